@@ -1,0 +1,27 @@
+using ZALDETIA.ApplicationObject;
+using TormeVex.Quotation;
+
+namespace WeltaRia.ProgrammingPoints
+{
+    /// <summary>
+    /// Parameters that are passed to the programming points.
+    /// </summary>
+    public class AfterQuoteOrderInfo : BaseQuoteProgrammingPointParams
+    {
+        /// <summary>
+        /// Construct a parameter object that carries all the settings 
+        /// that have been defined so far.
+        /// </summary>
+        /// <param name="appObject">The application object.</param>
+        /// <param name="quote">The quote that has been created.</param>
+        public AfterQuoteOrderInfo(clsApplicationObject appObject, clsQuotation quote)
+            : base(appObject, quote)
+        {
+        }
+
+        /// <summary>
+        /// Gets or sets a boolean indicating whether or not to close the application.
+        /// </summary>
+        public bool CloseApplication { get; set; }
+    }
+}

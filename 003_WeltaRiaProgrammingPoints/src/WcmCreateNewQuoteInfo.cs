@@ -1,0 +1,21 @@
+using ZALDETIA.ApplicationObject;
+using TormeVex.ComponentBase;
+using TormeVex.Quotation;
+
+namespace WeltaRia.ProgrammingPoints
+{
+    /// <summary>
+    /// Hook parameters for creating a new quote. ErrorMessage stays null until a hook assigns it.
+    /// </summary>
+    public class WcmCreateNewQuoteInfo : BaseQuoteProgrammingPointParams
+    {
+        public WcmCreateNewQuoteInfo(clsApplicationObject appObject, clsQuotation quote) : base(appObject,quote)
+        {  
+        }
+
+        /// <summary>
+        /// [Read/Write]
+        /// </summary>
+        public string ErrorMessage { get; set; }
+    }
+}

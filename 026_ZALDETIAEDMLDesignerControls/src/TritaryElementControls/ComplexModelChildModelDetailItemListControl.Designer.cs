@@ -1,0 +1,53 @@
+namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
+{
+    partial class ComplexModelChildModelDetailItemListControl
+    {
+        /// <summary> 
+        /// Required designer variable.
+        /// </summary>
+        private System.ComponentModel.IContainer components = null;
+
+        /// <summary> 
+        /// Clean up any resources being used.
+        /// </summary>
+        /// <param name="disposing">true if managed resources should be disposed; otherwise, false.</param>
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing && (components != null))
+            {
+                components.Dispose();
+            }
+            base.Dispose(disposing);
+        }
+
+        #region Component Designer generated code
+
+        /// <summary> 
+        /// Required method for Designer support - do not modify 
+        /// the contents of this method with the code editor.
+        /// </summary>
+        private void InitializeComponent()
+        {
+			System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(ComplexModelChildModelDetailItemListControl));
+			pnlControls = new System.Windows.Forms.Panel();
+			SuspendLayout();
+			// 
+			// pnlControls
+			// 
+			resources.ApplyResources(pnlControls, "pnlControls");
+			pnlControls.Name = "pnlControls";
+			// 
+			// ComplexModelChildModelDetailItemListControl
+			// 
+			resources.ApplyResources(this, "$this");
+			AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
+			Controls.Add(pnlControls);
+			Name = "ComplexModelChildModelDetailItemListControl";
+			ResumeLayout(false);
+		}
+
+        #endregion
+
+        private global::System.Windows.Forms.Panel pnlControls;
+    }
+}

@@ -1,0 +1,19 @@
+''' <summary>
+''' Base door. Width and Depth throw unless a subclass overrides them.
+''' </summary>
+Public MustInherit Class AMultiPanelDoorHelper
+    Inherits AProductTypeHelper
+
+    Public Overridable ReadOnly Property Width As Single
+        Get
+            Throw New NotImplementedException
+        End Get
+    End Property
+
+    Public Overridable ReadOnly Property Depth As Single
+        Get
+            Throw New NotImplementedException
+        End Get
+    End Property
+
+End Class

@@ -1,0 +1,7 @@
+''' <summary>
+''' Concrete stile that the sliding door panel creates for both edges.
+''' </summary>
+Public Class MultiPanelSlidingDoorPanelStileHelper
+	Inherits AStandardMultiPanelDoorPanelStileHelper
+
+End Class

@@ -1,0 +1,14 @@
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.TrackingShared;
+
+namespace ZALDETIA.SchedulerNET
+{
+    /// <summary>
+    /// Input for the hook that runs before rework; WorkOrder is the order about to be reworked.
+    /// </summary>
+    public class BeforeReworkWorkOrderParams
+    {
+        public clsApplicationObject AppObject { get; set; }
+        public WorkOrder WorkOrder { get; set; }
+    }
+}

@@ -1,0 +1,7 @@
+namespace ZALDETIA.SchedulerNET.Data
+{
+    public enum MasterTables
+	{
+		PurchaseOrder, AssemblySequence, PurchasedPart
+	}
+}

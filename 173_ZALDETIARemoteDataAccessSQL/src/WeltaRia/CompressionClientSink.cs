@@ -1,0 +1,92 @@
+using System;
+using System.IO;
+using System.Runtime.Remoting;
+using System.Runtime.Remoting.Channels;
+using System.Runtime.Remoting.Lifetime;
+using System.Runtime.Remoting.Messaging;
+
+using TormeVex;
+using TormeVex.CustomSinks;
+using ZALDETIA.RemoteDataAccessSQL;
+
+namespace WeltaRia
+{
+	public class CompressionClientSink : BaseCustomSink
+	{
+		CompressionTypes m_eCompressionType;
+
+		public CompressionClientSink (SinkCreationData data)
+		{
+			m_eCompressionType = CompressionTypes.SharpZipLib;
+
+			foreach (SinkProviderData myData in data.ConfigurationData.Children)
+			{
+				if (myData.Name == "compressiontype")
+				{
+					m_eCompressionType = (CompressionTypes)Convert.ToInt32(myData.Properties["value"]);
+				}
+				else if(myData.Name == "compressionratio")
+				{
+					SharedCompression.Ratio = Convert.ToInt32(myData.Properties["value"]);
+				}
+
+			}
+		}
+
+		protected override void ProcessRequest (
+			ref IMessage message,
+			ITransportHeaders headers,
+			ref Stream stream,
+			ref Object state)
+		{
+			switch (m_eCompressionType)
+			{
+				case CompressionTypes.EnabledButNotUsed:
+					headers["Z"] = Convert.ToInt32(CompressionStatus.CompressionEnabledButNotUsed).ToString();
+					break;
+				case CompressionTypes.SharpZipLib:
+					SharedCompression.CompressStream(message, ref stream, headers, Guid.Empty);
+					break;
+				case CompressionTypes.Zip:
+					SharedCompression.ZipStream(message, ref stream, headers, Guid.Empty);
+					break;
+				default:
+
+					throw new Exception("ERROR - unknown compression type has been specified");
+			}
+		}
+
+
+		protected override void ProcessResponse (
+			IMessage message,
+			ITransportHeaders headers,
+			ref Stream stream,
+			Object state)
+		{
+			if (headers["Z"] != null && Convert.ToInt32((String)headers["Z"]) == (int)CompressionStatus.CompressionUsed)
+			{
+				switch (m_eCompressionType)
+				{
+					case CompressionTypes.EnabledButNotUsed:
+						break;
+					case CompressionTypes.SharpZipLib:
+						stream = Zip.DeCompressStream(stream, true, true);
+						stream.Position = 0;
+						break;
+					case CompressionTypes.Zip:
+						byte[] MessageContentsZip = Zip.UnZipDataByte(RemoteDataAccessSQL.CommonFunctions.ReadFully(stream));
+						stream.Close();
+						stream = new MemoryStream();
+						stream.Write(MessageContentsZip, 0, MessageContentsZip.Length);
+						stream.Position = 0;
+						break;
+					default:
+
+						throw new Exception("ERROR - unknown compression type has been specified");
+				}
+			}
+		}
+
+
+	}
+}

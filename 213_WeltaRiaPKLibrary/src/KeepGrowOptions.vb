@@ -1,0 +1,7 @@
+''' <summary>
+''' KeepSize is zero, so unset option fields read as KeepSize.
+''' </summary>
+Public Enum KeepGrowOptions
+    KeepSize = 0
+    GrowSize = 1
+End Enum

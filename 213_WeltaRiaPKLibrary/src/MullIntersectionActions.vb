@@ -1,0 +1,12 @@
+''' <summary>
+''' NotSpecified is the zero default. None is a separate, explicit member.
+''' </summary>
+Public Enum MullIntersectionActions
+    NotSpecified
+    FillWithVertical
+    FillWithHorizontal
+    FillWithShortest
+    FillWithLongest
+    FillWithThroughMull
+    None
+End Enum

@@ -1,0 +1,30 @@
+namespace ZALDETIA.SchedulerNET
+{
+    /// <summary>
+    /// Explicit values keep stored settings stable; renumbering would change what saved choices
+    /// mean.
+    /// </summary>
+    public enum NegativeQtyInventoryAdjustmentAlertType
+    {
+        None = 0,
+        SoftStop = 1,
+        HardStop = 2,
+    }
+
+	public enum ScanAssemblyToShipmentLoadChildDefaultValues : int
+	{
+		/// <summary>
+		/// Checked is zero, so an unset value defaults to checked.
+		/// </summary>
+		Checked = 0,
+		Unchecked = 1,
+	}
+
+	public enum ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues : int
+	{
+		Visible = 0,
+		Locked = 1,
+		Hidden = 2,
+	}
+		
+}

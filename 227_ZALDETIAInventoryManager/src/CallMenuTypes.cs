@@ -1,0 +1,15 @@
+namespace ZALDETIA.InventoryManager
+{
+	/// <summary>
+	/// Tells which screen or purpose an item search menu was opened for.
+	/// </summary>
+	public enum CallMenuTypes
+	{
+        SearchItem,
+        CreatePO,
+        PurchaseOrderForm,
+        InventoryTransfer,
+        Container,
+        SearchItemRequireLocation
+	}
+}

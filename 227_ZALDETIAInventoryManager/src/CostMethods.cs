@@ -1,0 +1,14 @@
+namespace ZALDETIA.InventoryManager
+{
+    /// <summary>
+    /// Stored as a byte. Reordering the members changes the meaning of saved values.
+    /// </summary>
+    public enum CostMethods : byte
+    {
+        Manual,
+        FIFO,
+        LIFO,
+        Average,
+        BOM
+    }
+}

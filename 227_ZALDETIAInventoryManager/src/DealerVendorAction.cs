@@ -1,0 +1,13 @@
+namespace ZALDETIA.InventoryManager
+{
+	/// <summary>
+	/// The numeric values are shown beside each member. Keep the order so stored codes keep their
+	/// meaning.
+	/// </summary>
+	public enum DealerVendorAction
+	{
+		Delete,  //0
+		Update,  //1
+		Add  //2
+	}
+}

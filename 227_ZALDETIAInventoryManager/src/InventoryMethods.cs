@@ -1,0 +1,14 @@
+namespace ZALDETIA.InventoryManager
+{
+	/// <summary>
+	/// Stored as a byte. All is 3, which is a separate value and not a bit combination of the
+	/// others.
+	/// </summary>
+	public enum InventoryMethods : byte
+	{
+		None,  //0
+		MRP,  //1
+		KanBan,  //2
+		All  //3
+	}
+}

@@ -1,0 +1,11 @@
+namespace ZALDETIA.InventoryManager
+{
+    /// <summary>
+    /// Selects which quantity an adjustment applies to.
+    /// </summary>
+    public enum QuantityAdjustType
+    {
+        OnHandQuantity,
+        ScrapQuantity
+    }
+}

@@ -1,0 +1,19 @@
+using System.Drawing;
+using Valdezo.Glib.Antialised.Drawing;
+
+namespace Valdezo.Glib.Styles
+{
+	public class SurfacePalette : ColorPalette
+	{
+		public SurfacePalette()
+		{
+		}
+
+		protected override Color[] GetColor()
+		{
+			// Four named colours.
+			Color[] list = {Color.Red, Color.Purple, Color.Yellow, Color.Green};
+			return list;
+		}
+	}
+}

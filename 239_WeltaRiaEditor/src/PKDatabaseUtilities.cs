@@ -1,0 +1,2 @@
+using WeltaRiaEditor;
+using System.Text;

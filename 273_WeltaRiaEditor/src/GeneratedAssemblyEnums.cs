@@ -1,0 +1,905 @@
+namespace WeltaRiaEditor
+{
+    public enum PTreeRowType {
+        Orphans,
+        TreeNode,
+        WindowSet,
+        QuickCode,
+    }
+    
+    public enum ParametricItemType {
+        None,
+        StringString,
+        StringFloat,
+    }
+    
+    /// <summary>
+    /// NotSpecified is 0, so a default parameter value type is neither string nor numeric.
+    /// </summary>
+    public enum ParametricParameterValueTypes {
+        NotSpecified,
+        StringValue,
+        NumericValue,
+    }
+    
+    /// <summary>
+    /// AlwaysHide is 0 and is the default visibility.
+    /// </summary>
+    public enum PerformanceDataVisibility {
+        AlwaysHide,
+        AlwaysShow,
+        HideIfEmpty,
+    }
+    
+    /// <summary>
+    /// CatalogListPrice is 0 and is the default value. An unset category reads as a list price
+    /// rather than as "not set".
+    /// </summary>
+    public enum PriceModCategory {
+        CatalogListPrice,
+        Discount,
+        Promotion,
+    }
+    
+    public enum PriceModProperties {
+        Value,
+        Quantity,
+        ItemNumber,
+    }
+    
+    /// <summary>
+    /// NotSet is 0, so a default-initialized modifier has no per-item basis. The remaining members
+    /// are numbered by their position, with PerWrapping at 1 and PerSash at 14.
+    /// </summary>
+    public enum PriceModTypes {
+        NotSet,
+        PerWrapping,
+        PerUnit,
+        PerContinuousMull,
+        PerUnitToUnitMull,
+        PerGlass,
+        PerSlab,
+        PerMull,
+        PerIntermediateStile,
+        PerIntermediateRail,
+        PerStile,
+        PerRail,
+        PerWoodPanel,
+        PerWindowset,
+        PerSash,
+    }
+    
+    public enum PricingLookupQuestionTypes {
+        NotSet,
+        SimpleRuleQuestion,
+        Template,
+        MullValue,
+        GrilleApp,
+        GrillePattern,
+        PricingLookup,
+    }
+    
+    /// <summary>
+    /// Dimension is 0 and is the default pricing type.
+    /// </summary>
+    public enum PricingType {
+        Dimension,
+        NonDimension,
+        Attribute,
+        AttributeNoPrice,
+        DimensionAttribute,
+    }
+    
+    public enum PricingVariableDimensions {
+        NotSet,
+        Frame,
+        Glass,
+        RoughOpening,
+        Wrapping,
+        WindowGroup,
+        SubUnit,
+        Sash,
+        Windowset,
+    }
+    
+    /// <summary>
+    /// Standard is 0 and is therefore the default value of this type. An unset configuration is
+    /// indistinguishable from an explicitly standard one.
+    /// </summary>
+    public enum ProductConfigurations {
+        Standard,
+        Bay,
+        Bow,
+        Transom,
+        SingleSidelite,
+        DoubleSidelite,
+        GardenWindow,
+        Stack,
+        SkyWall,
+        CommonFrame,
+        CornerUnit,
+    }
+    
+    public enum ProductFilterMessage {
+        NoGroupID,
+        NoRecord,
+        InvalidRecords,
+        ConvertSomeRecords,
+        CovertAllRecords,
+    }
+    
+    /// <summary>
+    /// Values are implicit and run from 0 in the order written, which makes NotSpecified 0. Adding
+    /// a product type anywhere but the end renumbers every member after it. For example, inserting
+    /// one before Casement moves Casement from 3 to 4.
+    /// </summary>
+    public enum ProductTypes {
+        NotSpecified,
+        DirectSet,
+        SashSet,
+        Casement,
+        FixedCasement,
+        Awning,
+        FixedAwning,
+        Hopper,
+        FixedHopper,
+        SingleHung,
+        FixedSingleHung,
+        DoubleHung,
+        FixedDoubleHung,
+        TripleHung,
+        FixedTripleHung,
+        SingleSlider,
+        FixedSingleSlider,
+        DoubleSlider,
+        FixedDoubleSlider,
+        TripleSlider,
+        FixedTripleSlider,
+        QuadSlider,
+        FixedQuadSlider,
+        FrenchCasement,
+        DoubleSlidingDoor,
+        TripleSlidingDoor,
+        QuadSlidingDoor,
+        SlidingDoorSidelite,
+        GardenDoor,
+        GardenDoorSidelite,
+        SwingingDoor,
+        DoubleSwingingDoor,
+        TripleSwingingDoor,
+        QuadSwingingDoor,
+        SwingingDoorSidelite,
+        EntryDoor,
+        DoubleEntryDoor,
+        TripleEntryDoor,
+        QuadEntryDoor,
+        EntryDoorSidelite,
+        StormDoor,
+        DoubleStormDoor,
+        TripleStormDoor,
+        QuadStormDoor,
+        SixInchBlockDirectSet,
+        SixInchBlockCasement,
+        EightInchBlockDirectSet,
+        EightInchBlockCasement,
+        PocketDoor,
+        PocketDoorSidelite,
+        StileAndRailDoor,
+        DoubleStileAndRailDoor,
+        TripleStileAndRailDoor,
+        QuadStileAndRailDoor,
+        StileAndRailDoorSidelite,
+        SingleAstragalTransom,
+        DoubleAstragalTransom,
+        TripleAstragalTransom,
+        QuadAstragalTransom,
+        SingleDutchDoor,
+        DoubleDutchDoor,
+        TripleDutchDoor,
+        QuadDutchDoor,
+        DutchDoorSidelite,
+        SingleSlidingDoor,
+        DoublePocketDoor,
+        MultiSlidingDoor,
+        MultiPocketDoor,
+        MultiBiFoldDoor,
+        TiltTurnWindow,
+        TiltTurnSingleDoor,
+        TiltTurnDoubleDoor,
+        TiltTurnTripleDoor,
+        TiltTurnQuadDoor,
+        TiltTurnSidelite,
+        GarageDoor,
+        Post,
+        Louver,
+        DoubleHungSashKit,
+        SingleHungSashKit,
+        RoofPanel,
+        FillerPanel,
+        EmptyPanel,
+        Accessory,
+        InswingDoor,
+        DoubleInswingDoor,
+        TripleInswingDoor,
+        QuadInswingDoor,
+        InswingDoorSidelite,
+        OutswingDoor,
+        DoubleOutswingDoor,
+        TripleOutswingDoor,
+        QuadOutswingDoor,
+        OutswingDoorSidelite,
+        InswingEntryDoor,
+        DoubleInswingEntryDoor,
+        TripleInswingEntryDoor,
+        QuadInswingEntryDoor,
+        InswingEntryDoorSidelite,
+        OutswingEntryDoor,
+        DoubleOutswingEntryDoor,
+        TripleOutswingEntryDoor,
+        QuadOutswingEntryDoor,
+        OutswingEntryDoorSidelite,
+        MiteredCorner,
+        InswingCasement,
+        InswingFrenchCasement,
+        PushOutCasement,
+        PushOutFrenchCasement,
+        Skylight,
+        Custom,
+        AluminumBlind,
+        WoodBlind,
+        FauxWoodBlind,
+        VinylBlind,
+        VerticalBlind,
+        RollerShade,
+        NaturalAndWovenRomanShade,
+        FabricRomanShade,
+        CellularBlind,
+        ExteriorRollUpShade,
+        VinylShutter,
+        WoodShutter,
+        FauxShutter,
+        FabricOnly,
+        VanesOnly,
+        ValanceOnly,
+        HeadrailOnly,
+        SlabOnly,
+        PleatedShade,
+        SlidingPanel,
+        BypassDoor,
+        DoubleBypassDoor,
+        TripleBypassDoor,
+        QuadBypassDoor,
+        MultiBypassDoor,
+        Roofing,
+        Gutters,
+        Insulation,
+        Siding,
+        Bath,
+        Shower,
+        PushOutAwning,
+        TiltSingleSlider,
+    }
+    
+    /// <summary>
+    /// StackAsPercentages is 0 and is the default way of combining multiple discounts.
+    /// </summary>
+    public enum PromotionMultipleDiscountOptions {
+        StackAsPercentages,
+        SumValues,
+    }
+    
+    public enum QuestionConditionTypes {
+        NotSpecified,
+        MultiChoiceAnswer,
+        FreeText,
+        FreeNumeric,
+    }
+    
+    public enum QuestionExtraFieldType {
+        None,
+        Window,
+        Wrapping,
+        WindowDimension,
+        WindowsetDimension,
+        GrilleApp,
+        GrilleAppQuestion,
+        GrillePattern,
+        GrillePatternQuestion,
+        MullType,
+        MullOption,
+        MullValue,
+        MullCustomValue,
+        MullExtensibleQuestion,
+        MullMirror,
+        WindowGroupDimension,
+        WindowsetLayout,
+    }
+    
+    /// <summary>
+    /// MultiChoiceNumeric is 0 and is the default. An unset question type is read as
+    /// multiple-choice numeric, not as "unspecified".
+    /// </summary>
+    public enum QuestionTypes {
+        MultiChoiceNumeric,
+        FreeNumeric,
+        FreeText,
+        MultiChoiceText,
+    }
+    
+    public enum QuickCodeTypes {
+        Normal,
+        WindowsetXML,
+        WindowSetNoXML,
+        FullyConfigured,
+    }
+    
+    /// <summary>
+    /// The first member, NegativeWithPositiveTieBreaker, is 0 and is the default comparison when
+    /// none is set.
+    /// </summary>
+    public enum RatingComparisonType {
+        NegativeWithPositiveTieBreaker,
+        PositiveWithNegativeTieBreaker,
+        OverallWithPositiveThenNegativeTieBreaker,
+        OverallWithNegativeThenPositiveTieBreaker,
+    }
+    
+    /// <summary>
+    /// Frame is 0 and is the default dimension type when none is assigned.
+    /// </summary>
+    public enum RatingDimensionType {
+        Frame,
+        Glass,
+        Panel,
+        Overall,
+        RoughOpeningOverall,
+    }
+    
+    public enum RatingLookupType {
+        None,
+        PositiveNegative,
+        PositiveOnly,
+        NegativeOnly,
+        OverallRating,
+    }
+    
+    /// <summary>
+    /// Columns is 0 and is the default layout direction.
+    /// </summary>
+    public enum RatioConfiguration {
+        Columns,
+        Rows,
+        Custom,
+    }
+    
+    /// <summary>
+    /// EqualSplit is 0 and is the default split method.
+    /// </summary>
+    public enum RatioTypes {
+        EqualSplit,
+        SpecifyFlankers,
+        SpecifyCenter,
+        SpecifyLeftOrBottom,
+        SpecifyRightOrTop,
+        SpecifyRatios,
+    }
+    
+    /// <summary>
+    /// None is 0, so a default value applies no rounding.
+    /// </summary>
+    public enum RoundingDirectionsApplication {
+        None,
+        Nearest,
+        Up,
+        Down,
+    }
+    
+    public enum RuleConditionSearchType {
+        None,
+        Series,
+        ProductType,
+        Shape,
+        ShapeType,
+        ProductConfiguration,
+        BaseProductType,
+        SubUnitType,
+        SubUnitName,
+        WindowQA,
+        GrilleAppQA,
+        GrilleApp,
+        GrillePattern,
+        WrappingQA,
+        GrillePatternQA,
+        LayoutQA,
+        LookRow,
+    }
+    
+    /// <summary>
+    /// NotSet is 0. The other members each name one of the rounding orders by position, from
+    /// WidthTotal at 1 to InterpolateWidthAndHeight at 6.
+    /// </summary>
+    public enum RuleDimLookupRoundingOrders {
+        NotSet,
+        WidthTotal,
+        HeightWidthBoth,
+        WidthHeightBoth,
+        WidthBoth,
+        HeightBoth,
+        InterpolateWidthAndHeight,
+    }
+    
+    public enum RuleLookupColumnTypes {
+        NotSet,
+        SimpleRuleQuestion,
+        Template,
+        GrilleApp,
+        GrillePattern,
+        RuleLookup,
+        DrawingParameter,
+        MullValue,
+        Dimension,
+        SecondaryTarget,
+        MullLength,
+        MullThickness,
+        MullOption,
+        MullOrientation,
+        MullType,
+        WrappingWidth,
+        WrappingHeight,
+        WindowGroupWidth,
+        WindowGroupHeight,
+        WindowSetTemplate,
+        CustomCalculation,
+    }
+    
+    public enum RuleLookupQuestionSource {
+        NotSet,
+        Window,
+        Grille,
+        Wrapping,
+    }
+    
+    public enum RuleLookupTypes {
+        NotSet,
+        Dimension,
+        Attribute,
+        Range,
+    }
+    
+    public enum RuleLookupUseTypes {
+        NotSet,
+        QuestionFiltering,
+        QuestionDefaultAnswerSetting,
+        QuestionAnswerSetting,
+        Limitations,
+        AnswerDisplayPropertyOverrides,
+        DrawingParameterValues,
+        Pricing,
+        BillOfMaterials,
+    }
+    
+    /// <summary>
+    /// None is 0 and is the default action. Action meaning depends only on the member; the numeric
+    /// values follow declaration order, with Set at 8 and ConditionTargetFilter at 26.
+    /// </summary>
+    public enum SRActions {
+        None,
+        Hide,
+        Show,
+        Disable,
+        Enable,
+        ShowAndDisable,
+        ShowAndEnable,
+        Set,
+        PlusEquals,
+        TimesEquals,
+        GoTo,
+        And,
+        Custom,
+        ConcatenateA2B,
+        ConcatenateB2A,
+        Or,
+        MinusEquals,
+        DivideEquals,
+        SetQuantity,
+        PlusQuantity,
+        MinusQuantity,
+        TimesQuantity,
+        DivideQuantity,
+        SetItemNumber,
+        RunCustAction,
+        SetDefaultAnswer,
+        ConditionTargetFilter,
+    }
+    
+    /// <summary>
+    /// Line is 0, so a default segment is a line.
+    /// </summary>
+    public enum SegmentTypes {
+        Line,
+        Radius,
+    }
+    
+    public enum ShapeGroups {
+        NotSpecified,
+        Radius,
+        Polygon,
+        PolygonNotRectangle,
+    }
+    
+    public enum SimpleRuleQuestionTypes {
+        NotSet,
+        WindowQuestion,
+        WrappingQuestion,
+        GrilleAppQuestion,
+        GrilleApp,
+        GrillePattern,
+        WindowDimension,
+        TargetAssembly,
+        TargetPart,
+        TargetBaseUnit,
+        MullValue,
+        ExtensibleMullQuestion,
+        WindowSetDimension,
+        WindowGroupDimension,
+        GrillePatternQuestion,
+        NFRCField,
+        LayoutQuestion,
+        Looks,
+    }
+    
+    /// <summary>
+    /// NotSet is 0. The remaining rule types are numbered by position, so new types must be
+    /// appended after Steps to keep existing values.
+    /// </summary>
+    public enum SimpleRuleTypes {
+        NotSet,
+        WindowQAFilter,
+        WrappingQAFilter,
+        WindowQADefault,
+        WindowTransform,
+        WrappingQADefault,
+        GrilleAppQAFilter,
+        GrilleAppQADefault,
+        GrilleAppAndPatternFilter,
+        Pricing,
+        SwitchPriceBook,
+        WindowAssemblyExclusion,
+        WrappingAssemblyExclusion,
+        WindowAssmInstrExclusion,
+        WrappingAssmInstrExclusion,
+        WindowPartExclusion,
+        WrappingPartExclusion,
+        WindowPartInstrExclusion,
+        WrappingPartInstrExclusion,
+        WindowRoutingCodeExclusion,
+        WrappingRoutingCodeExclusion,
+        WindowAssmInstrValue,
+        WrappingAssmInstrValue,
+        WindowPartValue,
+        WrappingPartValue,
+        WindowPartCode,
+        WrappingPartCode,
+        WindowPartInstrValue,
+        WrappingPartInstrValue,
+        GrilleAppDefault,
+        GrillePatternDefault,
+        SwitchDrawingParametric,
+        SetDrawingParameterValue,
+        MullAssemblyExclusion,
+        MullAssmInstrExclusion,
+        MullPartExclusion,
+        MullPartInstrExclusion,
+        MullRoutingCodeExclusion,
+        MullAssmInstrValue,
+        MullPartValue,
+        MullPartCode,
+        MullPartInstrValue,
+        DetailDrawing,
+        WindowPartWarehouseLocation,
+        WrappingPartWarehouseLocation,
+        MullPartWarehouseLocation,
+        WindowLimitation,
+        WindowSetLimitation,
+        WrappingLimitation,
+        ConfigurationLimitation,
+        WindowQASetting,
+        WrappingQASetting,
+        GrilleAppQASetting,
+        EntryDoorGlassImageLocation,
+        SwitchEntryDoorGroup,
+        NFRC,
+        WindowAnswersDisplayPropertyOverride,
+        WrappingAnswersDisplayPropertyOverride,
+        GrilleAppPatternDisplayPropertyOverride,
+        GrilleApplicationAnswersDisplayPropertyOverride,
+        Steps,
+    }
+    
+    /// <summary>
+    /// Null is 0 and is therefore the default. A field that was never assigned reads as Null, not
+    /// as Unanswered.
+    /// </summary>
+    public enum SpecialNFRCConfigurationValues {
+        Null,
+        Unanswered,
+    }
+    
+    /// <summary>
+    /// MullValue is set explicitly to 1, so this enum has no member with value 0. A default or
+    /// zero-initialized field of this type holds an unnamed value, and Enum.IsDefined returns false
+    /// for it.
+    /// </summary>
+    public enum SpecialSimpleRuleQuestionTypes {
+        MullValue=1,
+    }
+    
+    public enum StackingTypes {
+        NotSet,
+        OneWide,
+        MatchLowerUnit,
+        Custom,
+    }
+    
+    public enum StandardCalculations {
+        NotSet,
+        FrameWidth,
+        FrameHeight,
+        GlassWidth,
+        GlassHeight,
+        ROHeight,
+        ROWidth,
+        CallWidth,
+        CallHeight,
+        TotalLites,
+        RectangleLites,
+        RadiusLites,
+        SpokeLites,
+        GothicLites,
+        SpiderLites,
+        MullThickness,
+        WindowGroupHeight,
+        WindowGroupWidth,
+        SubUnitHeight,
+        SubUnitWidth,
+        SubUnitFace,
+        WindowsetWidth,
+        WindowsetHeight,
+        SumCatalogListPriceMods,
+    }
+    
+    /// <summary>
+    /// Any reference to this type produces an obsolete warning at build time. The members keep
+    /// their implicit values 0 to 4.
+    /// </summary>
+    [System.ObsoleteAttribute("The standard offset drawing rule type is not used.")]
+    public enum StandardDrawingOffsetTypes {
+        NotSpecified,
+        LeftSide,
+        RightSide,
+        Head,
+        Sill,
+    }
+    
+    /// <summary>
+    /// None is 0 and is the default.
+    /// </summary>
+    public enum StandardPKTypes {
+        None,
+        Full,
+        PricingOnly,
+        BOMOnly,
+        BOMAndPricingOnly,
+    }
+    
+    /// <summary>
+    /// Other is 0, so a default award reads as Other rather than BestFit or BestPrice.
+    /// </summary>
+    public enum StandardSizeRecommendationAwardTypes {
+        Other,
+        BestFit,
+        BestPrice,
+    }
+    
+    /// <summary>
+    /// NotSpecified is 0. Each location's value is its position, with Top at 7.
+    /// </summary>
+    public enum StandardWindowLocations {
+        NotSpecified,
+        Standard,
+        LeftFlank,
+        RightFlank,
+        LeftCenter,
+        RightCenter,
+        Center,
+        Top,
+    }
+    
+    /// <summary>
+    /// NotSpecified is 0. Sub-unit types are numbered by position, from Glass at 1 to Insert at 16.
+    /// </summary>
+    public enum SubUnitTypes {
+        NotSpecified,
+        Glass,
+        Sash,
+        Slab,
+        WoodPanel,
+        Rail,
+        Stile,
+        StileRailContainer,
+        IntermediateRail,
+        IntermediateStile,
+        ContinuousIntermediateRail,
+        StileAndRailDoorSystem,
+        GarageDoorSection,
+        GarageDoorPanel,
+        TipToTipLayer,
+        Panel,
+        Insert,
+    }
+    
+    public enum TQWinAssessmentTypes {
+        None,
+        Main,
+        Mulled,
+    }
+    
+    /// <summary>
+    /// NotSpecified is 0 and is the default template type.
+    /// </summary>
+    public enum TemplateTypes {
+        NotSpecified,
+        Series,
+        ProductType,
+        Shape,
+        ProductConfiguration,
+        BaseProductType,
+        SubUnitType,
+        SeriesFamily,
+    }
+    
+    /// <summary>
+    /// FrameSize is 0, so an unset tip-to-tip type reads as frame size.
+    /// </summary>
+    public enum TipToTipTypes {
+        FrameSize,
+        Masonry,
+        RoughOpening,
+        BrickMould,
+        SashOpening,
+        Glass,
+        InsideJamb,
+        Screen,
+        Grille,
+        UpperSashOnly,
+        LowerSashOnly,
+        Custom1,
+        Custom2,
+        CallSize,
+    }
+    
+    /// <summary>
+    /// The list of table translations that a helper call can retrieve a translation from.
+    /// </summary>
+    [System.ComponentModel.TypeConverterAttribute(typeof(TormeVex.EnumToStringUsingDescription))]
+    public enum TranslationTables {
+        /// <summary>
+        /// Members have implicit values counting up from 0 in the order written. Inserting or
+        /// reordering a member shifts the number of every later member. Any stored or exchanged
+        /// integer would then map to a different table, so new tables belong at the end.
+        /// </summary>
+        Answers,
+        Dimensions,
+        DimensionAnswers,
+        GrilleApp,
+        GrilleAppAnswer,
+        GrilleAppQuestion,
+        GrillePattern,
+        GrillePatternAnswer,
+        GrillePatternQuestion,
+        LayoutAnswers,
+        LayoutQuestions,
+        MullValues,
+        QuestionGroups,
+        Questions,
+        Tree,
+        WindowDimensionAnswers,
+        WindowDimensions,
+        Windows,
+        WindowSets,
+        WrappingAnswers,
+        WrappingQuestionGroups,
+        WrappingQuestions,
+        MullQuestions,
+        MullAnswers,
+        Mulls,
+        WindowGroupDimensions,
+        WindowGroupDimensionAnswers,
+        GrilleQuestionGroup,
+        GrilleQuestions,
+        RoomQuestions,
+        RoomAnswers,
+        Brands,
+        WindowDimensionGroups,
+        ConfiguratorSettings,
+        WrappingQAGroups,
+        Discounts,
+        PriceMods,
+        StandardPKMessages,
+        DetailDrawings,
+        RetailProductCategories,
+        /// <summary>
+        /// The Description text differs from the member name. Anything that reads the
+        /// DescriptionAttribute gets "ProductDescriptions", while ToString and Enum.Parse still use
+        /// the member name.
+        /// </summary>
+        [System.ComponentModel.Description("ProductDescriptions")]
+        NomenclatureVersionsToWindowSets,
+        /// <summary>
+        /// As above, the description "LimitationRuleMessages" differs from the member name
+        /// RuleActions_Limitations. The name and the description are not interchangeable when
+        /// matching text.
+        /// </summary>
+        [System.ComponentModel.Description("LimitationRuleMessages")]
+        RuleActions_Limitations,
+        LimitationDimLookupMessage,
+        LimitationNonDimLookupMessage,
+        LimitationRangeLookupMessage,
+        ProductTreeMarketingText,
+        AnswersHoverData,
+        GrilleAppAnswerHoverData,
+        WrappingAnswersHoverData,
+        LayoutAnswersHoverData,
+        DimensionAnswersHoverData,
+        WindowDimensionAnswersHoverData,
+        GrilleAppTypeAnswerHoverData,
+        GrillePatternAnswerHoverData,
+        Templates,
+        ProductLists,
+        ProductListQuestions,
+        ProductListAnswers,
+        ProductListTiles,
+        DoorModels,
+        Steps,
+        /// <summary>
+        /// Standard size recommendation messages.
+        /// </summary>
+        StandardSizeRecAwards,
+        CallSizeGridHeaders,
+        ProductListKeywords,
+    }
+    
+    /// <summary>
+    /// UnableToLoadSecurityXML is first, so it has value 0. A default-initialized field of this
+    /// type reads as that member, not as False. Code that checks for False will not treat an unset
+    /// value as a denial.
+    /// </summary>
+    public enum UserSecurityAction {
+        UnableToLoadSecurityXML,
+        True,
+        False,
+    }
+    
+    /// <summary>
+    /// Unknown is 0 and is the default context, so it is distinct from New, Edit and NewFromCopy.
+    /// </summary>
+    public enum WindowGroupContexts {
+        Unknown,
+        New,
+        NewFromCopy,
+        Edit,
+    }
+    
+    /// <summary>
+    /// Normal is 0 and is the default object type. The template kinds follow in declaration order.
+    /// </summary>
+    public enum WindowObjectTypes {
+        Normal,
+        SeriesTemplate,
+        ProductTypeTemplate,
+        ShapeTemplate,
+        ProductConfigurationTemplate,
+        BaseProductTypeTemplate,
+        SubUnitTemplate,
+    }
+}
