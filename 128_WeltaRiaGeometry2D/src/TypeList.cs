@@ -1,6 +1,5 @@
 using System;
 
-using ZALDETIA.Foundation.Utility.Geometry ;
 
 namespace WeltaRia.Geometry2D
 {
