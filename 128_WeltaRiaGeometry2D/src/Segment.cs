@@ -840,6 +840,8 @@ namespace WeltaRia.Geometry2D {
 			// The old points are taken back to unit space under the current matrix before it is
 			// replaced.
 			temp_point_2 = transformation_matrices.Inverse_transform_point(old_point_2);
+			// Each step below maps these unit-space points through the whole matrix built so far.
+			PointD unit_point_1 = temp_point_1, unit_point_2 = temp_point_2;
 
 			// The matrix is rebuilt from scratch; it is not composed with the previous transform.
 			transformation_matrices		= new Matrix_Pair();
@@ -852,8 +854,8 @@ namespace WeltaRia.Geometry2D {
 			transformation_matrices.Add_scale(1, height_to_width_ratio, rotation_point);
 
 			// Transform the inverse-transformed points.
-			temp_point_1 = Transform_point(temp_point_1);
-			temp_point_2 = Transform_point(temp_point_2);
+			temp_point_1 = Transform_point(unit_point_1);
+			temp_point_2 = Transform_point(unit_point_2);
 			
 			// Get the distance of the segment and the new
 			// segment.
@@ -868,8 +870,8 @@ namespace WeltaRia.Geometry2D {
 			transformation_matrices.Add_scale(scale_x, scale_y, rotation_point);
 
 			// Transform the original points again.
-			temp_point_1 = Transform_point(temp_point_1);
-			temp_point_2 = Transform_point(temp_point_2);
+			temp_point_1 = Transform_point(unit_point_1);
+			temp_point_2 = Transform_point(unit_point_2);
 
 			// Change the angle between the transformed points
 			// to match the angle between the new points.
@@ -884,7 +886,7 @@ namespace WeltaRia.Geometry2D {
 
 			// Change the position of the transformed point 1 so that it
 			// matches the position of the new point 1
-			temp_point_1 = Transform_point(temp_point_1);
+			temp_point_1 = Transform_point(unit_point_1);
 			translate_x = new_point_1.X - temp_point_1.X;
 			translate_y = new_point_1.Y - temp_point_1.Y;
 			// Translation is applied last, so point 2 lands on new_point_2 only when scale and

@@ -56,11 +56,10 @@ namespace WeltaRia.Geometry2D {
 		/// <param name="value_list"></param>
 		public void Add(int key, Segment_List value_list) {
 			int temp_count = Count;
-			// Holds segments from key onward, which must move up; the first loop instead fills it
-			// with keys below key.
+			// Holds the segments after key, which must move up; the one at key is replaced.
 			Segment[] temp_array = new Segment[temp_count - key];
-			for (int index = 1; index < key; index++) {
-				temp_array[index - 1] = this[index];
+			for (int index = key + 1; index <= temp_count; index++) {
+				temp_array[index - key - 1] = this[index];
 			}
 
 			for (int index = 0; index < value_list.Count; index++) {

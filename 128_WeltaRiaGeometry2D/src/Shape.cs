@@ -14,6 +14,8 @@ namespace WeltaRia.Geometry2D
             width_by_points,
             height_and_width_by_points,
             height_and_width_only,
+            // Picture's name for a shape centered on the point that its first dimension gives.
+            centered_by_dimension = centered_on_point,
         }
 
         public int m_dimension_1_id, m_dimension_2_id, m_dimension_3_id, m_dimension_4_id, m_dimension_5_id;
@@ -521,7 +523,7 @@ namespace WeltaRia.Geometry2D
                 {
                     // Lines take a scale transform. Other segment forms are rebuilt with both end
                     // points scaled instead.
-                    if (segment.Get_segment_type() == Segment.Form_type.line_type)
+                    if (segment.Get_segment_type() == Segment.segment_types.line)
                     {
                         segment.transformation_matrices.Add_scale(width_amount, height_amount, point);
                     }

@@ -514,7 +514,7 @@ namespace WeltaRia.Geometry2D
         /// <summary>
         /// Throws on an empty array. On ties, the first point found is kept.
         /// </summary>
-        public static PointD Greatest_x(PointD[] points)       //returns the greatest x value from a point array
+        public static PointD Greatest_x(params PointD[] points)       //returns the greatest x value from a point array
         {
             PointD greatest_x_point = points[0];
             foreach(PointD point in points)
@@ -530,7 +530,7 @@ namespace WeltaRia.Geometry2D
         /// <summary>
         /// Throws on an empty array. On ties, the first point found is kept.
         /// </summary>
-        public static PointD Greatest_y(PointD[] points)       //returns the greatest y value from a point array
+        public static PointD Greatest_y(params PointD[] points)       //returns the greatest y value from a point array
         {
             PointD greatest_y_point = points[0];
             foreach (PointD point in points)
@@ -546,7 +546,7 @@ namespace WeltaRia.Geometry2D
         /// <summary>
         /// Throws on an empty array. On ties, the first point found is kept.
         /// </summary>
-        public static PointD Least_x(PointD[] points)       //returns the smallest x value from a point array
+        public static PointD Least_x(params PointD[] points)       //returns the smallest x value from a point array
         {
             PointD least_x_point = points[0];
             foreach (PointD point in points)
@@ -562,7 +562,7 @@ namespace WeltaRia.Geometry2D
         /// <summary>
         /// Throws on an empty array. On ties, the first point found is kept.
         /// </summary>
-        public static PointD Least_y(PointD[] points)       //returns the smallest y value from a point array
+        public static PointD Least_y(params PointD[] points)       //returns the smallest y value from a point array
         {
             PointD least_y_point = points[0];
             foreach (PointD point in points)

@@ -101,6 +101,14 @@ namespace EvtaNia
         }
 
         /// <summary>
+        /// The named-argument form that QuoteHelpDialog calls: no expand, and at most 100 items
+        /// unless top says otherwise.
+        /// </summary>
+        public Task<List<Microsoft.Graph.ListItem>> GetListItems(string SiteId, string ListId, string select = null, string filter = null, string orderBy = null, int top = 100) {
+            return GetListItems(SiteId, ListId, select, null, filter, orderBy, top);
+        }
+
+        /// <summary>
         /// Only errors whose message contains "timeout" are retried, after a 30 second wait. Any
         /// other error is rethrown at once.
         /// </summary>

@@ -448,7 +448,7 @@ namespace EvtaNia
             {
                 // The lookup id is read from the companion "...LookupId" key, which Graph returns
                 // with the lookup field. A cast fails if that key is missing or is not a string.
-                Shared.User_ContactID = (string)accounts.First().Fields.AdditionalData["Associated_x0020_ContactsLookupId"];
+                Shared.User_ContactID = int.Parse((string)accounts.First().Fields.AdditionalData["Associated_x0020_ContactsLookupId"]);
             }
         }
 
