@@ -21,7 +21,7 @@ namespace ZALDETIA.AutoloaderLib
 	/// <summary>
 	/// Summary description for AutoloaderLib.
 	/// </summary>
-	public class AutoloaderLib
+	public partial class AutoloaderLib
 	{
         public const int TIMEOUT_LENGTH = 90000;
         public const int CHUNK_SIZE = 92160;
@@ -46,7 +46,13 @@ namespace ZALDETIA.AutoloaderLib
         private string AuthenticateServer;
 		private string RootDirectory;
 		private Guid ConfiguratorID;
-        private OleDbConnection oleConnection;
+        // Created on first use: OleDb (the local Access database) is Windows-only, and the
+        // start reads no database.
+        private OleDbConnection m_oleConnection;
+        private OleDbConnection oleConnection
+        {
+            get { return m_oleConnection ?? (m_oleConnection = new OleDbConnection()); }
+        }
 		private ArrayList AutoloaderFiles;
         private string[] arAutoloaderFiles;
 
@@ -102,7 +108,6 @@ namespace ZALDETIA.AutoloaderLib
                 SetConnString = true;
             }
 
-            oleConnection = new OleDbConnection();
             oCRC = new CRC();
             oLogUtil = new LogUtility(rootDirectory);
 
@@ -1930,7 +1935,7 @@ namespace ZALDETIA.AutoloaderLib
                 autoloaderServices.Url = UpdateServer;
                 autoloaderServices.ZALDETIASoapHeaderValue = new sAutoloader.ZALDETIASoapHeader();
                 autoloaderServices.ZALDETIASoapHeaderValue.SessionID = SessionID;
-                eReturn = (AutoloaderReturnCode)autoloaderServices.GetServerConfigurator(out upgradePopup, oCS.ConfiguratorID);
+                eReturn = (AutoloaderReturnCode)autoloaderServices.GetServerConfigurator(ref upgradePopup, oCS.ConfiguratorID);
                 if (eReturn != AutoloaderReturnCode.Success || upgradePopup == null)
                 {
                     this.PostMessageToLogFile("Failed to read NEW Configurator information to the server!", "AutoloaderLib.AddNewConfigurator");
@@ -2161,7 +2166,7 @@ namespace ZALDETIA.AutoloaderLib
                     }
                 }
 
-                sSecureService.SecureServices services = new sSecureService.SecureServices();
+                ZALDETIA.Autoloader.sSecureServices.SecureServices services = new ZALDETIA.Autoloader.sSecureServices.SecureServices();
                 services.Url = bestServer;
                 Guid userID = Guid.Empty;
                 bool bAuthenticated = services.AuthenticateUserSimple(sUsername, sPassword, out userID, out SessionID);
@@ -2861,7 +2866,7 @@ namespace ZALDETIA.AutoloaderLib
             autoloaderServices.Url = this.UpdateServer;
             autoloaderServices.ZALDETIASoapHeaderValue = new sAutoloader.ZALDETIASoapHeader();
             autoloaderServices.ZALDETIASoapHeaderValue.SessionID = SessionID;
-            eReturn = (AutoloaderReturnCode)autoloaderServices.GetAuthenticationTicket(out ticket);
+            eReturn = (AutoloaderReturnCode)autoloaderServices.GetAuthenticationTicket(ref ticket);
             if (eReturn != AutoloaderReturnCode.Success && ticket == null)
             {
                 this.PostMessageToLogFile("Failed to get Authentication Ticket from server " + this.UpdateServer, "AutoloaderLib.GetAutheticationTicket");

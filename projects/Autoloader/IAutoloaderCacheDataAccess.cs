@@ -1,0 +1,9 @@
+namespace ZALDETIA.Autoloader
+{
+    /// <summary>
+    /// The local Autoloader cache, as AutoloaderCacheDataAccess implements it.
+    /// </summary>
+    internal interface IAutoloaderCacheDataAccess
+    {
+    }
+}
