@@ -11,7 +11,6 @@ using TormeVex;
 using TormeVex.Security;                                         
 using ZALDETIA.ApplicationConfiguration;                                       
 using TormeVex.Quotation;                                        
-using ZALDETIA.StockUnitDataAccess;                                            
                                                                           
 namespace ZALDETIA.LocalDataAccess                                             
 {                                                                         

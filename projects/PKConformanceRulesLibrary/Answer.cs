@@ -1,0 +1,10 @@
+namespace WeltaRia
+{
+    public class Answer
+    {
+        public string BackendName { get; set; }
+        public string DisplayName { get; set; }
+        public string HelpImage { get; set; }
+        public bool Visible { get; set; } = true;
+    }
+}

@@ -1,0 +1,9 @@
+namespace TormeVex.PKConformanceRules
+{
+    /// <summary>The PK environment a rule runs against: its database and its images folder.</summary>
+    public class PKEnvironment
+    {
+        public string ParadigmPlusConnectionString { get; set; }
+        public string PKImagesPath { get; set; }
+    }
+}

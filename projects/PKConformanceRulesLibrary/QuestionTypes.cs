@@ -1,0 +1,8 @@
+namespace WeltaRia
+{
+    public enum QuestionTypes
+    {
+        Generic,
+        Wall
+    }
+}

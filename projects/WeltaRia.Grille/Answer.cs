@@ -1,0 +1,8 @@
+namespace WeltaRia
+{
+    public class Answer
+    {
+        public string DisplayName { get; set; }
+        public bool Visible { get; set; } = true;
+    }
+}

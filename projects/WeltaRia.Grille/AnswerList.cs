@@ -1,0 +1,6 @@
+using System.Collections.Generic;
+
+namespace WeltaRia
+{
+    public class AnswerList : List<Answer> { }
+}

@@ -1,0 +1,132 @@
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace ZALDETIA.Controls.PropControl
+{
+    /// <summary>
+    /// A list of named values under category headings: a list value is picked from a drop-down,
+    /// another is typed (Enter or leaving the box commits it). Each change raises PropertyChanged.
+    /// Rows are added with AddCategory/AddCategoryAttribute and shown by UpdateMe.
+    /// </summary>
+    public class PropControl : UserControl
+    {
+        private const int RowHeight = 24;
+
+        public delegate void OnPropertyChangeHandler(object sender, PropChangeEventArgs e);
+        public event OnPropertyChangeHandler PropertyChanged;
+
+        private readonly List<KeyValuePair<Guid, string>> categories = new List<KeyValuePair<Guid, string>>();
+        private readonly Dictionary<Guid, List<PropAttributeItem>> attributes = new Dictionary<Guid, List<PropAttributeItem>>();
+        private Guid savedSelectedID;
+
+        public PropControl()
+        {
+            AutoScroll = true;
+        }
+
+        public bool GoToNextControlOnEnter { get; set; }
+        public bool AutoAdvanceToAnyProperty { get; set; }
+        public bool EnableAutoAdvance { get; set; }
+        public bool HelpDisabled { get; set; }
+        public bool HideSelection { get; set; }
+
+        /// <summary>The ID of the row being edited.</summary>
+        public Guid SelectedID { get; set; }
+
+        public Guid AddCategory(string name)
+        {
+            Guid id = Guid.NewGuid();
+            categories.Add(new KeyValuePair<Guid, string>(id, name));
+            attributes[id] = new List<PropAttributeItem>();
+            return id;
+        }
+
+        public void AddCategoryAttribute(Guid categoryID, ref PropAttributeItem item)
+        {
+            attributes[categoryID].Add(item);
+        }
+
+        public void ClearMe()
+        {
+            categories.Clear();
+            attributes.Clear();
+            Controls.Clear();
+        }
+
+        public void SaveState()
+        {
+            savedSelectedID = SelectedID;
+        }
+
+        public void RestoreState()
+        {
+            SelectedID = savedSelectedID;
+            foreach (Control editor in Controls)
+            {
+                PropAttributeItem item = editor.Tag as PropAttributeItem;
+                if (item != null && item.ID == SelectedID && SelectedID != Guid.Empty)
+                    editor.Select();
+            }
+        }
+
+        /// <summary>Shows the rows added since the last ClearMe.</summary>
+        public void UpdateMe()
+        {
+            SuspendLayout();
+            Controls.Clear();
+            int y = 0;
+            int labelWidth = Math.Max(120, Width / 2);
+            foreach (KeyValuePair<Guid, string> category in categories)
+            {
+                Controls.Add(new Label { Text = category.Value, Font = new Font(Font, FontStyle.Bold), Location = new Point(0, y), Size = new Size(Width, RowHeight), Anchor = AnchorStyles.Left | AnchorStyles.Right | AnchorStyles.Top });
+                y += RowHeight;
+                foreach (PropAttributeItem item in attributes[category.Key])
+                {
+                    Controls.Add(new Label { Text = item.Name, Location = new Point(8, y + 3), Size = new Size(labelWidth - 8, RowHeight - 3) });
+                    Control editor = item.Type == PropAttributeType.List ? (Control)ListEditor(item) : TextEditor(item);
+                    editor.Tag = item;
+                    editor.Enabled = !item.Locked;
+                    editor.BackColor = item.BackGroundColor;
+                    editor.Location = new Point(labelWidth, y);
+                    editor.Size = new Size(Math.Max(60, Width - labelWidth - 4), RowHeight);
+                    editor.Anchor = AnchorStyles.Left | AnchorStyles.Right | AnchorStyles.Top;
+                    editor.Enter += delegate { SelectedID = item.ID; };
+                    Controls.Add(editor);
+                    y += RowHeight;
+                }
+            }
+            ResumeLayout();
+        }
+
+        private ComboBox ListEditor(PropAttributeItem item)
+        {
+            ComboBox combo = new ComboBox { DropDownStyle = ComboBoxStyle.DropDown };
+            combo.Items.AddRange(item.Values.ToArray());
+            combo.Text = item.Value;
+            combo.SelectedIndexChanged += delegate
+            {
+                if (combo.SelectedIndex >= 0 && (string)combo.SelectedItem != item.Value)
+                    Commit(item, (string)combo.SelectedItem);
+            };
+            return combo;
+        }
+
+        private TextBox TextEditor(PropAttributeItem item)
+        {
+            TextBox text = new TextBox { Text = item.Value };
+            text.KeyDown += (sender, e) => { if (e.KeyCode == Keys.Enter && text.Text != item.Value) Commit(item, text.Text); };
+            text.Leave += delegate { if (text.Text != item.Value) Commit(item, text.Text); };
+            return text;
+        }
+
+        private void Commit(PropAttributeItem item, string value)
+        {
+            item.Value = value;
+            SelectedID = item.ID;
+            if (PropertyChanged != null)
+                PropertyChanged(this, new PropChangeEventArgs(item, value));
+        }
+    }
+}

@@ -1,0 +1,10 @@
+namespace WeltaRia
+{
+    public enum QuestionTypes
+    {
+        PickList,
+        MultiPickList,
+        Numeric,
+        TextBox
+    }
+}

@@ -1,0 +1,11 @@
+namespace TormeVex
+{
+    /// <summary>Whether configuring stops at a question until it is answered.</summary>
+    public enum StopTypeEnum
+    {
+        NOSTOP,
+        StopHere,
+        StopUnlessForced,
+        OverrideStop
+    }
+}

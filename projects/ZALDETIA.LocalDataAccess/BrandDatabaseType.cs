@@ -1,0 +1,11 @@
+namespace TormeVex.Brands
+{
+    /// <summary>The kind of database a brand's local data is kept in.</summary>
+    public enum BrandDatabaseType
+    {
+        NotFound,
+        Access,
+        SqlLite,
+        SqlServer
+    }
+}

@@ -1,0 +1,9 @@
+namespace TormeVex.Quotation
+{
+    /// <summary>How a quote came from its parent.</summary>
+    public enum ChildQuoteTypes
+    {
+        Copy,
+        Revision
+    }
+}

@@ -1,0 +1,9 @@
+namespace TormeVex.Quotation
+{
+    /// <summary>A promotional price the customer gets for an item on a quote.</summary>
+    public class CustomerPriceItem
+    {
+        public string ItemName { get; set; }
+        public double Price { get; set; }
+    }
+}

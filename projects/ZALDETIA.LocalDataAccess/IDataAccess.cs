@@ -1,0 +1,16 @@
+using System;
+using TormeVex.Quotation;
+
+namespace ZALDETIA.IDataAccess
+{
+    /// <summary>The quote repository the client works against: the local store or the server database.</summary>
+    public interface IDataAccess
+    {
+        bool LoadQuote(ref clsQuotation oQD);
+
+        /// <summary>Saves the quote and returns the ID of the history entry written for it.</summary>
+        bool AddSmartQuote(clsQuotation quote, Guid userID, out Guid quoteHistoryID);
+
+        bool DeleteLineItemMaster(Guid oIMid, Guid QuoteID);
+    }
+}

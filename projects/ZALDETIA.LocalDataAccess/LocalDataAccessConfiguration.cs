@@ -1,0 +1,12 @@
+namespace ZALDETIA.ApplicationConfiguration
+{
+    /// <summary>The application settings the local data access reads.</summary>
+    public class LocalDataAccessConfiguration
+    {
+        /// <summary>Projects are kept per opportunity rather than per quote.</summary>
+        public bool ProjectLevelDataForOpportunities { get; set; }
+
+        /// <summary>Quotes carry the customer's promotional prices.</summary>
+        public bool ShowPromotionalCustomerPricing { get; set; }
+    }
+}

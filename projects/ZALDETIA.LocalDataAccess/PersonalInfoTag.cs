@@ -1,0 +1,9 @@
+using System;
+
+namespace TormeVex.Quotation
+{
+    public class PersonalInfoTag
+    {
+        public Guid gUserID { get; set; }
+    }
+}

@@ -1,0 +1,10 @@
+namespace CommonLibrary.Quotation
+{
+    /// <summary>The kind of entry written to a quote's history.</summary>
+    public enum HistoryAction
+    {
+        General,
+        ADD,
+        CHANGE
+    }
+}
