@@ -9,7 +9,7 @@ using Ionic.Zip;
 
 namespace ZALDETIA.AutoloaderLib
 {
-    public class AutoloaderLib
+    public partial class AutoloaderLib
     {
         /// <summary>
         /// Values are set explicitly because callers convert them to integers, so reordering or

@@ -7,7 +7,6 @@ using System.Data.SqlClient;
 using System.Data.SqlServerCe;
 using System.Collections;
 using System.Collections.Generic;
-using ZALDETIA.Autoloader.DataAccessManager;
 using ZALDETIA.Autoloader.Shared;
 using Ionic.Zip;
 

@@ -1157,43 +1157,7 @@ namespace ZALDETIA.AutoloaderLib
         #endregion // public functions
 
         #region private classes & functions
-        
-        /// <summary>
-        /// The filter is lazy and re-evaluated on each enumeration. When RestrictToSpecifiedBrands
-        /// is set but RestrictToBrands is null, nothing is yielded.
-        /// </summary>
-        private IEnumerable<BrandVersion> GetAccessibleBrandVersions(BrandVersionList BrandVersions, bool RestrictToSpecifiedBrands, IEnumerable<int> RestrictToBrands)
-        {
-            if(BrandVersions != null)
-            {
-                foreach( var b in BrandVersions )
-                {
-                    if( RestrictToSpecifiedBrands )
-                    {
-                        bool isOk = false;
-                        if( null != RestrictToBrands )
-                        {
-                            foreach( int i in RestrictToBrands )
-                            {
-                                if( i == b.BrandID )
-                                {
-                                    isOk = true;
-                                    break;
-                                }
-                            }
-                        }
-                        if( !isOk )
-                            continue;
-                    }
-                    if (HasAccessToBrand(b.BrandID))
-                    {
-                        yield return b;
-                    }
-                }
-            }
-        }
 
-        
         #endregion // private functions 
 
         /// <summary>
