@@ -10,27 +10,23 @@ using System.Drawing.Printing;
 using System.Drawing.Text;
 using System.Windows.Forms;
 
-using Valdezo.Glib.Utils;
 using Valdezo.Glib.Container.Layout;
 using Valdezo.Glib.Grid;
 using Valdezo.Glib.Drawing;
 using Valdezo.Glib.Drawing.Drawing2D;
-using Valdezo.Glib.Axis.Design;
-using Valdezo.Glib.Design.Collection;
 using Valdezo.Glib.Design.TypeConverters;
 using Valdezo.Glib.Axis;
 using Valdezo.Utils.Debug;
 using Valdezo.Glib.Axis.Label;
 
 using Valdezo.Elements.Background;
-using Valdezo.Elements.Scale;
 
 #endregion
 
 namespace Valdezo
 {
 	[TypeConverter(typeof(AdditionalAxisConverter))]
-	public class AdditionalAxis : XYAxisStyle
+	public partial class AdditionalAxis : XYAxisStyle
 	{
 		public AdditionalAxis()
 		{

@@ -1,11 +1,9 @@
 using System.ComponentModel;
 using Web = System.Web;
 using Glib = Valdezo.Glib.Design;
-using Valdezo.Glib.Design.Collections;
 using Valdezo.Utils.Serialization;
 using Valdezo.Elements.Background;
 using Valdezo.Glib.Design.TypeConverters;
-using Valdezo.PropertyBrowserModel;
 
 using Window = System.Windows.Forms;
 

@@ -13,13 +13,13 @@ using Valdezo.Glib.Axis;
 using Valdezo.Glib.Drawing;
 using Valdezo.Data.DataSet;
 using Valdezo.Glib.Styles;
-using Valdezo.Glib.Drawing.Text;
 using Valdezo.Glib.Drawing.Drawing2D;
 using Valdezo.Glib.Drawing.Drawing3D;
 using Valdezo.Elements;
 using Valdezo.Elements.Markers;
 using Valdezo.Elements.Legend;
 using Valdezo.Elements.ToolTip;
+using ToolTip = Valdezo.Elements.ToolTip.ToolTip;
 using Valdezo.Elements.Background;
 using Valdezo.Elements.GuideLine;
 using Valdezo.Elements.Navigator;
@@ -27,6 +27,7 @@ using Valdezo.Utils.HitTest;
 using Valdezo.Charts.Line;
 using Valdezo.Advanced;
 using Valdezo.Utils.Debug;
+using Valdezo.Glib.Container;
 
 namespace Valdezo.Charts
 {
@@ -1323,6 +1324,7 @@ namespace Valdezo.Charts
 			{
 				InitializeData();
 				InitializeLabel(PreData(dataset, dataLayout));
+				Pre_AxisProperties();
 				UpdateAxisLabel();
 
 				InvalidateLegend();

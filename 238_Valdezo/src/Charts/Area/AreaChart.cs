@@ -13,16 +13,14 @@ using Valdezo.Glib.Drawing.Drawing2D;
 using Valdezo.Glib.Drawing.Drawing3D;
 using Valdezo.Elements;
 using Valdezo.Elements.Background;
-using Valdezo.Elements.Border;
 using Valdezo.Elements.Legend;
-using Valdezo.Charts.DataType;
 
 namespace Valdezo.Charts.Area
 {
 	/// <summary>
 	/// Área Chart Class
 	/// </summary>
-	public class AreaChart : BaseChart
+	public partial class AreaChart : BaseChart
 	{
 		protected internal float[,] datapoint;
 		private float[] maxpoint;	//becareful it is only availible for stacked mode
@@ -607,7 +605,7 @@ namespace Valdezo.Charts.Area
                 Properties.Stacked = false;
             if (!IsReal3D())
             {
-                if ((int)this.YAxisStyle.ScaleType == (int)ScaleType.Fixed)
+                if ((int)this.YAxisStyle.ScaleType == (int)AxisScaleTypes.Unit)
                 {
                     if (Properties.Stacked)
                     {
@@ -635,7 +633,7 @@ namespace Valdezo.Charts.Area
                     Plot.WorldBound = CurrentDataRange;
                 }
             }
-            else if ((int)this.ZAxisStyle.ScaleType == (int)ScaleType.Fixed)
+            else if ((int)this.ZAxisStyle.ScaleType == (int)AxisScaleTypes.Unit)
             {
                 ZAxis.SetDataBound(maxWithoutStacked, minWithoutStacked);
                 this.CurrentZDataRange = new PointF(this.minWithoutStacked , this.maxWithoutStacked);

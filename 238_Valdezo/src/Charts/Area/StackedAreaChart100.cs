@@ -5,7 +5,6 @@ using System.ComponentModel;
 using Valdezo.Glib;
 using Valdezo.Data;
 using Valdezo.Glib.Axis;
-using Valdezo.Glib.Labels;
 using Valdezo.Data.DataSet;
 using Valdezo.Glib.Drawing;
 using Valdezo.Glib.Drawing.Drawing2D;
@@ -73,7 +72,7 @@ namespace Valdezo.Charts.Area{
 						// leave a gap or an overshoot at the top edge.
 						if(i == SeriesNum - 1)  //last array
 							sum = this.max;
-						worldPt = new PointF(j + separate,DetectYLog(sum));
+						worldPt = new PointF(j + separate,(float)DetectYLog(sum));
 						worldPt =(PointF)((Graphics2D)plot).World2Screen(worldPt,ref visible);
 						
 						DataPt[i][j] = (PointF)worldPt;
@@ -106,7 +105,7 @@ namespace Valdezo.Charts.Area{
 							sum += datapoint[k,j];
 						if(i == SeriesNum - 1)  //last array
 							sum = this.max;
-						worldPt = new PointF(j + separate,DetectYLog(sum));
+						worldPt = new PointF(j + separate,(float)DetectYLog(sum));
 						worldPt =(PointF)((Graphics2D)plot).World2Screen(worldPt,ref visible);
 						
 						DataPt[i][j] = (PointF)worldPt;
@@ -140,7 +139,7 @@ namespace Valdezo.Charts.Area{
 						if(i == SeriesNum - 1)  //last array
 							sum = this.max;
 						// In real 3D the value goes on the Z axis, and Y stays 0.
-						worldPt = new Point3DF(j + separate,0,DetectZLog(sum));
+						worldPt = new Point3DF(j + separate,0,(float)DetectZLog(sum));
 						DataPt[i][j] = worldPt;
 					}						
 				}	
@@ -175,7 +174,7 @@ namespace Valdezo.Charts.Area{
 		protected override void Pre_AxisProperties(){
 			this.XAxis.StringLabelType = StringLabelTypes.Series;
 			this.XAxisStyle.MajorGrid.Visible = false;
-			this.YAxisStyle.LabelFormat.Format = Label.FormatType.Percent;
+			this.YAxisStyle.LabelFormat.Format = Valdezo.Glib.Axis.Label.FormatType.Percent;
 			// A multiplier of .01 turns the 0 to 100 axis values into 0 to 1 fractions, so the
 			// Percent format shows 50 as 50%.
 			this.YAxisStyle.LabelFormat.MultiNumber =  .01m;
@@ -187,14 +186,14 @@ namespace Valdezo.Charts.Area{
 		}
 
 		protected override void PreZAxis3D(){
-			this.ZAxisStyle.LabelFormat.Format = Label.FormatType.Percent;
+			this.ZAxisStyle.LabelFormat.Format = Valdezo.Glib.Axis.Label.FormatType.Percent;
 			this.ZAxisStyle.LabelFormat.MultiNumber = .01m;
 		}
 
 		protected override void PreAxis2D(RectangleF oldOrigin){
 			base.PreAxis2D(oldOrigin);
 			this.YAxis.LabelType = AxisLabelTypes.ValueLabel;
-			this.YAxisStyle.LabelFormat.Format = Label.FormatType.Percent;
+			this.YAxisStyle.LabelFormat.Format = Valdezo.Glib.Axis.Label.FormatType.Percent;
 			this.YAxisStyle.LabelFormat.MultiNumber =  .01m;
 			this.YAxisStyle.LabelStyle.Visible = true;
 		}

@@ -3,19 +3,15 @@ using System.Drawing;
 using System.Windows.Forms;
 using System.ComponentModel;
 
-using Valdezo.Glib.Providers;
 using Valdezo.Glib.Drawing;
 using Valdezo.Glib.Design;
 using Valdezo.Glib.Styles;
-using Valdezo.Glib.GraphicPaths;
 
 using Valdezo.Data.DataSet;
 using Valdezo.Elements.Legend;
-using Valdezo.Elements.Axis;
 using Valdezo.Elements;
 using Valdezo.Advanced;
 using Valdezo.Glib;
-using Valdezo.Utils.Math;
 using Valdezo.Utils.Debug;
 
 namespace Valdezo.Charts.Bar
@@ -23,7 +19,7 @@ namespace Valdezo.Charts.Bar
 	/// <summary>
 	/// Bar chart control.
 	/// </summary>
-	public class BarChart : BaseChart
+	public partial class BarChart : BaseChart
 	{
 		/// <summary>
 		/// These flags make Pre_Layout apply its spacing swap once per switch between real 3D and
@@ -239,7 +235,7 @@ namespace Valdezo.Charts.Bar
 				// This happens before the hidden-value check, so a hidden value of 0 no longer
 				// matches when ShowZeroDataPoint is on.
 				if(emptyDataPointStyle.ShowZeroDataPoint && input == 0f) input = 0.05f;
-				if( input == emptyDataPointStyle.GetHiddenValue() && emptyDataPointStyle.ConnectedStyle == LineConnect.None )
+				if( input == emptyDataPointStyle.GetHiddenValue() && emptyDataPointStyle.ConnectedStyle == ConnectedStyle.Hidden )
 				{
 					return 0;
 				}

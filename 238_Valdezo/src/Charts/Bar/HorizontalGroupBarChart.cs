@@ -10,9 +10,6 @@ using Valdezo.Glib.Drawing.Drawing2D;
 using Valdezo.Glib.Drawing.Drawing3D;
 using Valdezo.Glib.Axis;
 
-using Valdezo.Charts.Outer;
-using Valdezo.Charts.Design;
-using Valdezo.Charts.Drawing.ZBuffer;
 
 namespace Valdezo.Charts.Bar
 {
@@ -70,7 +67,7 @@ namespace Valdezo.Charts.Bar
 				
 				// Range adjustment applies only to a linear X scale, but the dirty flag is cleared
 				// afterwards in every case.
-				if( XAxisStyle.ScaleType == ScaleTypes.Linear)
+				if( XAxisStyle.ScaleType == AxisScaleTypes.Normal)
 				{
 					if(Properties.Stacked)
 					{

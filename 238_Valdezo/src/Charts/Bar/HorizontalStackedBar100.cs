@@ -10,10 +10,6 @@ using Valdezo.Glib.Drawing.Drawing2D;
 using Valdezo.Glib.Drawing.Drawing3D;
 using Valdezo.Glib.Axis;
 
-using Valdezo.Charts.Outer;
-using Valdezo.Charts.Design;
-using Valdezo.Charts.Legend;
-using Valdezo.Charts.Drawing.ZBuffer;
 
 namespace Valdezo.Charts.Bar
 {

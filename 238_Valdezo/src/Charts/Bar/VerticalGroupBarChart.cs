@@ -7,7 +7,6 @@ using Valdezo.Glib.Drawing.Drawing2D;
 using Valdezo.Glib.Drawing.Drawing3D;
 using Valdezo.Glib.Axis;
 using Valdezo.Elements.Background;
-using Valdezo.Charts.CartesianCharts;
 
 namespace Valdezo.Charts.Bar
 {
@@ -78,7 +77,7 @@ namespace Valdezo.Charts.Bar
 				{
 					base.SuspendLayout();
 						
-					if(YAxisStyle.ScaleType == AxisStyle.ScaleTypes.Normal)	//일반 축의 경우
+					if(YAxisStyle.ScaleType == AxisScaleTypes.Normal)	//일반 축의 경우
 					{
 						if(Properties.Stacked)	
 						{

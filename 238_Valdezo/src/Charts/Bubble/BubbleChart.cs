@@ -17,7 +17,7 @@ using Valdezo.Utils.Debug;
 
 namespace Valdezo.Charts.Bubble
 {
-	public class BubbleChart : BaseChart
+	public partial class BubbleChart : BaseChart
 	{
 		private float[,] datapoint = null;
 
@@ -234,7 +234,7 @@ namespace Valdezo.Charts.Bubble
 							filledLight.AddEllipse(circle);
 
 							PathGradientBrush filledPathGradient = new PathGradientBrush(filledLight);
-							filledPathGradient.BrabeRen = new PointF((float)((circle.Left+circle.Right)/2), (float)((circle.Top+circle.Bottom)/2));
+							filledPathGradient.CenterPoint = new PointF((float)((circle.Left+circle.Right)/2), (float)((circle.Top+circle.Bottom)/2));
 							filledPathGradient.CenterColor =  Color.White;
 							filledPathGradient.SurroundColors = new Color[] {Color.FromArgb(transparentsize ,Properties.ChartMonoColor)};
 
@@ -258,7 +258,7 @@ namespace Valdezo.Charts.Bubble
 							filledLight.AddEllipse(circle);
 
 							PathGradientBrush filledPathGradient = new PathGradientBrush(filledLight);
-							filledPathGradient.BrabeRen = new PointF((float)((circle.Left+circle.Right)/2), (float)((circle.Top+circle.Bottom)/2));
+							filledPathGradient.CenterPoint = new PointF((float)((circle.Left+circle.Right)/2), (float)((circle.Top+circle.Bottom)/2));
 							filledPathGradient.CenterColor =  Color.White;
 							filledPathGradient.SurroundColors = new Color[] {Color.FromArgb(transparentsize ,GetStyleColor(i))};
 
@@ -327,7 +327,7 @@ namespace Valdezo.Charts.Bubble
 								filledLight.AddEllipse(circle);
 
 								PathGradientBrush filledPathGradient = new PathGradientBrush(filledLight);
-								filledPathGradient.BrabeRen = new PointF((float)((circle.Left+circle.Right)/2), (float)((circle.Top+circle.Bottom)/2));
+								filledPathGradient.CenterPoint = new PointF((float)((circle.Left+circle.Right)/2), (float)((circle.Top+circle.Bottom)/2));
 								filledPathGradient.CenterColor =  Color.White;
 								filledPathGradient.SurroundColors = new Color[] {Color.FromArgb(transparentsize ,this.Properties.ChartMonoColor)};
 
@@ -351,7 +351,7 @@ namespace Valdezo.Charts.Bubble
 								filledLight.AddEllipse(circle);
 
 								PathGradientBrush filledPathGradient = new PathGradientBrush(filledLight);
-								filledPathGradient.BrabeRen = new PointF((float)((circle.Left+circle.Right)/2), (float)((circle.Top+circle.Bottom)/2));
+								filledPathGradient.CenterPoint = new PointF((float)((circle.Left+circle.Right)/2), (float)((circle.Top+circle.Bottom)/2));
 								filledPathGradient.CenterColor =  Color.White;
 								filledPathGradient.SurroundColors = new Color[] {Color.FromArgb(transparentsize ,GetStyleColor(i))};
 

@@ -1,9 +1,7 @@
 using System;
 using System.Drawing;
-using Valdezo.Elements.Styles;
 using Valdezo.Charts;
 using Valdezo.Glib.Axis;
-using Valdezo.Data.Iterators;
 using Valdezo.Utils.Debug;
 using Valdezo.Glib.Drawing;
 using Valdezo.Data.DataSet;
@@ -293,7 +291,7 @@ namespace Valdezo.Charts.Bubble
 							PathGradientBrush pbrush = new PathGradientBrush(graphpath);
 
 							//Set Center Point
-							pbrush.BrabeRen = new PointF((ellipserect.Left + ellipserect.Right)/2, (ellipserect.Top + ellipserect.Bottom)/2);
+							pbrush.CenterPoint = new PointF((ellipserect.Left + ellipserect.Right)/2, (ellipserect.Top + ellipserect.Bottom)/2);
 
 							//Set CenterColor as White
 							pbrush.CenterColor = Color.White;
@@ -320,7 +318,7 @@ namespace Valdezo.Charts.Bubble
 							PathGradientBrush pbrush = new PathGradientBrush(graphpath);
 
 							//Set Center Point
-							pbrush.BrabeRen = new PointF((ellipserect.Left + ellipserect.Right)/2, (ellipserect.Top + ellipserect.Bottom)/2);
+							pbrush.CenterPoint = new PointF((ellipserect.Left + ellipserect.Right)/2, (ellipserect.Top + ellipserect.Bottom)/2);
 
 							//Set CenterColor as White
 							pbrush.CenterColor = Color.White;
@@ -386,7 +384,7 @@ namespace Valdezo.Charts.Bubble
 							PathGradientBrush pbrush = new PathGradientBrush(graphpath);
 
 							//Set Center Point
-							pbrush.BrabeRen = new PointF((ellipserect.Left + ellipserect.Right)/2, (ellipserect.Top + ellipserect.Bottom)/2);
+							pbrush.CenterPoint = new PointF((ellipserect.Left + ellipserect.Right)/2, (ellipserect.Top + ellipserect.Bottom)/2);
 
 							//Set CenterColor as White
 							pbrush.CenterColor = Color.White;
@@ -412,7 +410,7 @@ namespace Valdezo.Charts.Bubble
 							PathGradientBrush pbrush = new PathGradientBrush(graphpath);
 
 							//Set Center Point
-							pbrush.BrabeRen = new PointF((ellipserect.Left + ellipserect.Right)/2, (ellipserect.Top + ellipserect.Bottom)/2);
+							pbrush.CenterPoint = new PointF((ellipserect.Left + ellipserect.Right)/2, (ellipserect.Top + ellipserect.Bottom)/2);
 
 							//Set CenterColor as White
 							pbrush.CenterColor = Color.White;

@@ -7,13 +7,8 @@ using Valdezo.Glib.Drawing;
 using Valdezo.Glib.Axis;
 using Drawing3D = Valdezo.Glib.Drawing.Drawing3D;
 using Valdezo.Elements.Legend;
-using Valdezo.Glib.General;
 using Valdezo.Glib.Styles;
 using Valdezo.Utils;
-using Valdezo.Elements.Styles;
-using XAxisProperties = Valdezo.Elements.Styles.XAxisProperties;
-using YAxisProperties = Valdezo.Elements.Styles.YAxisProperties;
-using ZAxisProperties = Valdezo.Elements.Styles.ZAxisProperties;
 
 namespace Valdezo.Charts.Custom
 {

@@ -6,11 +6,7 @@ using Valdezo.Data.DataSet;
 using Valdezo.Glib.Drawing;
 using Valdezo.Glib.Axis;
 using Valdezo.Elements.Legend;
-using Valdezo.Glib.Labels;
-using Valdezo.Glib.Axis.Plot3D;
-using Valdezo.Glib.Axis.Plot3D.Objects;
 using Valdezo.Charts;
-using Valdezo.Utils.WebImageGenerator;
 namespace Valdezo.Charts.HightLowOpenClose
 {
 	/// <summary>

@@ -4,7 +4,6 @@ using System.Collections;
 using System.ComponentModel;
 using Valdezo.Glib.Drawing;
 using Valdezo.Glib.Styles;
-using Valdezo.Utils.WebImageGenerator;
 namespace Valdezo.Charts.HightLowOpenClose
 {
 	/// <summary>

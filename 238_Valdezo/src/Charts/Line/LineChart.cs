@@ -22,7 +22,7 @@ namespace Valdezo.Charts.Line
 	/// <summary>
 	/// The LineChart class enables you to generate charts as Line Chart
 	/// </summary>
-	public sealed class LineChart : BaseChart
+	public sealed partial class LineChart : BaseChart
 	{
 		/// <summary>
 		/// Values per series and column, indexed [row, column]. Stacked rendering sums rows 0..r of
@@ -343,7 +343,7 @@ namespace Valdezo.Charts.Line
 					SuspendLayout();
 					// Bounds are only adjusted for a linear Y scale. Other scale types keep their
 					// current range, but the dirty flag is still cleared.
-					if(this.YAxisStyle.ScaleType == ScaleType.Linear) 
+					if(this.YAxisStyle.ScaleType == AxisScaleTypes.Normal) 
 					{
 						if(Properties.Stacked) 
 						{

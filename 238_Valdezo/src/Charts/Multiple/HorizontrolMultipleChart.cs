@@ -15,7 +15,6 @@ using Valdezo.Glib.Drawing;
 using Valdezo.Glib.Drawing.Drawing2D;
 using Valdezo.Glib.Drawing.Drawing3D;
 using Valdezo.Glib.Styles;
-using Valdezo.Glib.Axis.Base;
 using Valdezo.Charts.Line;
 using Valdezo.Utils.HitTest;
 
@@ -75,7 +74,7 @@ namespace Valdezo.Charts.Multiple
 		{
 			if (properties.ShowMarker == true ) 
 			{			
-				Marker iMarker = SetSeriesMarker((int)properties.MarkerType);
+				Marker iMarker = SetSeriesMarker(properties.MarkerType);
 				Size mSize = SetMarkerSize(properties.MarkerSize, 0.0025f);
 				Color color = seriesColor;
 				Point point = Point.Empty;
@@ -662,12 +661,12 @@ namespace Valdezo.Charts.Multiple
 				if (IsReal3D())
 				{
 					// In true 3D, Y holds one slot per series and Z holds the categories.
-					if (YAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
+					if (YAxisStyle.ScaleType == AxisScaleTypes.Automatic)
 					{
 						bottom = SeriesCount;
 						top = 0;
 					}
-					if (ZAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
+					if (ZAxisStyle.ScaleType == AxisScaleTypes.Automatic)
 					{
 						farZ = count - 1;
 						nearZ = 0;
@@ -679,14 +678,14 @@ namespace Valdezo.Charts.Multiple
 				}
 				else
 				{
-					if (XAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
+					if (XAxisStyle.ScaleType == AxisScaleTypes.Automatic)
 					{
 						right = (float)max;
 						left = (float)min;
 						autoScale = true;
 					}
 				
-					if (YAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
+					if (YAxisStyle.ScaleType == AxisScaleTypes.Automatic)
 					{
 						bottom = count - 1;
 						top = 0;
@@ -702,7 +701,7 @@ namespace Valdezo.Charts.Multiple
 				CategoryCount = (int)CurrentDataRange.Height + 1;
 				if (IsReal3D())
 				{
-					if (XAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
+					if (XAxisStyle.ScaleType == AxisScaleTypes.Automatic)
 						if (CurrentDataRange.Width > OriginalDataRange.Width)
 						{
 							right = OriginalDataRange.Right;
@@ -710,13 +709,13 @@ namespace Valdezo.Charts.Multiple
 							autoScale = true;
 						}
 					
-					if (YAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
+					if (YAxisStyle.ScaleType == AxisScaleTypes.Automatic)
 					{
 						bottom = SeriesCount;
 						top = 0;
 						autoScale = true;
 					}
-					if (ZAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
+					if (ZAxisStyle.ScaleType == AxisScaleTypes.Automatic)
 					{
 						farZ = (float)OriginalDataRange.Height;
 						nearZ = 0;
@@ -725,7 +724,7 @@ namespace Valdezo.Charts.Multiple
 				}
 				else
 				{	
-					if (YAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
+					if (YAxisStyle.ScaleType == AxisScaleTypes.Automatic)
 						if (CurrentDataRange.Height != OriginalDataRange.Height)
 						{
 							bottom = OriginalDataRange.Bottom;
@@ -736,7 +735,7 @@ namespace Valdezo.Charts.Multiple
 					{
 						// Stacked data resets X to 0..largest row total when X is auto-adjusted or
 						// when the current range has shrunk below the original.
-						if ((XAxisStyle.ScaleType == AxisScaleType.AutoAdjust) || (CurrentDataRange.Width < OriginalDataRange.Width))
+						if ((XAxisStyle.ScaleType == AxisScaleTypes.Automatic) || (CurrentDataRange.Width < OriginalDataRange.Width))
 						{
 							right = (float)singleStackedMax;
 							left = 0;
@@ -744,7 +743,7 @@ namespace Valdezo.Charts.Multiple
 						}
 					}
 					else
-						if (XAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
+						if (XAxisStyle.ScaleType == AxisScaleTypes.Automatic)
 							if (CurrentDataRange.Width > OriginalDataRange.Width)
 							{
 								right = OriginalDataRange.Right;
@@ -1039,7 +1038,7 @@ namespace Valdezo.Charts.Multiple
 				// Markers are listed only in 2D views, the only views where Draw2DMarker draws
 				// them.
 				if ((BaseChartStyle.Series[i].ShowMarker == true) && IsView2D())
-					legend.MarkerType = ((MarkerTypes)BaseChartStyle.Series[i].MarkerType).ToString();
+					legend.MarkerType = BaseChartStyle.Series[i].MarkerType.ToString();
 
 				if (BaseChartStyle.Series[i].MultiColor == true)
 					legend.SymbolColors = BaseChartStyle.ColorPalette.Palettes;

@@ -11,7 +11,6 @@ using System.Drawing.Drawing2D;
 using Valdezo.Utils.HitTest;
 using Valdezo.Elements.Markers;
 using Valdezo.Charts.Line;
-using Valdezo.Collections;
 using Valdezo.Glib.Axis;
 using Valdezo.Elements.Background;
 

@@ -9,13 +9,8 @@ using Valdezo.Data.DataSet;
 using Valdezo.Glib.Drawing;
 using Valdezo.Elements;
 using Valdezo.Elements.Background;
-using Valdezo.Elements.Border;
-using Valdezo.Elements.Events;
-using Valdezo.Elements.Image;
 using Valdezo.Elements.Legend;
-using Valdezo.Elements.Title;
 using Valdezo.Glib.Drawing.Drawing3D;
-using Xheo.Licensing;
 
 
 
@@ -550,14 +545,14 @@ namespace Valdezo.Charts.Pie
 					// Pieces are indexed by label position, so the number of labels must not
 					// exceed pie.Pieces.Count.
 					PointF start = PointF.Empty ;
-					if(this.Properties.LabelStyle == LabelStyle.CENTER)
+					if(this.Properties.LabelStyle == PieLabelStyle.Inside)
 						start = pie.Pieces[i].GetCenter() ;
 					else
 						start = pie.Pieces[i].GetRim() ;
 
 					PointF end = PointF.Empty;
 					
-					if(this.Properties.LabelStyle == LabelStyle.CENTER)
+					if(this.Properties.LabelStyle == PieLabelStyle.Inside)
 						end = pie.Pieces[i].GetCenter() ;
 					else
 					end = pie.Pieces[i].GetPoint((int)(pie.GetRadius()*1.2F)) ;
@@ -576,14 +571,14 @@ namespace Valdezo.Charts.Pie
 				for(int i = 0 ; i < this.RowsLabel.Length ; i ++)
 				{
 					PointF start = PointF.Empty ;
-					if(this.Properties.LabelStyle == LabelStyle.CENTER)
+					if(this.Properties.LabelStyle == PieLabelStyle.Inside)
 						start = pie.Pieces[i].GetCenter() ;
 					else
 						start = pie.Pieces[i].GetRim() ;
 					
 					PointF end = PointF.Empty;
 					
-					if(this.Properties.LabelStyle == LabelStyle.CENTER)
+					if(this.Properties.LabelStyle == PieLabelStyle.Inside)
 						end = pie.Pieces[i].GetCenter() ;
 					else
 						end = pie.Pieces[i].GetPoint((int)(pie.GetRadius()*1.2F)) ;

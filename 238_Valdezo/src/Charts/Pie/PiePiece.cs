@@ -267,7 +267,7 @@ namespace Valdezo.Charts.Pie
 			piePath.AddPie(pieBound.X , pieBound.Y , pieBound.Width , pieBound.Height , this.start , this.sweepAngle );
 
 			PathGradientBrush pgBrush = new PathGradientBrush( piePath ) ;
-			pgBrush.BrabeRen = new PointF( location.X , location.Y ) ;
+			pgBrush.CenterPoint = new PointF( location.X , location.Y ) ;
 			pgBrush.CenterColor = Color.FromArgb( 128 , Color.White ) ;
 			// The half-transparent white center stays solid over the inner 80% of the slice before
 			// fading to half-transparent black.
@@ -309,7 +309,7 @@ namespace Valdezo.Charts.Pie
 			// does.
 			pieBoundPath.Reset() ;
 			pieBoundPath.AddPie(pieBound.X , pieBound.Y , pieBound.Width , pieBound.Height , this.start , this.sweepAngle );
-			brsh.BrabeRen = new PointF( location.X , location.Y ) ;
+			brsh.CenterPoint = new PointF( location.X , location.Y ) ;
 			brsh.CenterColor = Color.FromArgb( 128 , Color.White ) ;
 			brsh.FocusScales = new PointF( focusScale1 ,focusScale1 ) ;
 			brsh.SurroundColors = new Color[] { Color.FromArgb( 128 , Color.Black ) };

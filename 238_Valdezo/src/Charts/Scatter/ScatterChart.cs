@@ -258,7 +258,7 @@ namespace Valdezo.Charts.Scatter
 		{
 			get
 			{
-				return this.Style.ScatterProperties;
+				return this.BaseChartStyle.ScatterProperties;
 			}
 		}
 
@@ -492,13 +492,13 @@ namespace Valdezo.Charts.Scatter
 					{
 						// The regression is fitted on axis-mapped values, not raw data. On a log
 						// axis the line and its equation therefore describe the mapped scale.
-						unit.X = this.XAxis.MapValue(datapoint[General, j]);
-						unit.Y = this.YAxis.MapValue(datapoint[General + 1, j]);
+						unit.X = (float)this.XAxis.MapValue(datapoint[General, j]);
+						unit.Y = (float)this.YAxis.MapValue(datapoint[General + 1, j]);
 						_x[j] = unit.X;
 						_y[j] = unit.Y;
 						// scale is written by World2Screen but is not checked in this 2D path, so
 						// markers are drawn even when it reports false.
-						Point pnt = ((Graphics2D)plot).World2Screen(unit,out scale);
+						Point pnt = ((Graphics2D)plot).World2Screen(unit,ref scale);
 						point[i,j] = pnt; 
 					}
 
@@ -607,13 +607,13 @@ namespace Valdezo.Charts.Scatter
 					{
 						if (this.Properties.Series == true)
 						{
-							this.marker = MarkerFactory.MakeMarker(this.Style.ScatterProperties.SeriesStyle[i].MarkerType);
+							this.marker = MarkerFactory.MakeMarker(this.BaseChartStyle.ScatterProperties.SeriesStyle[i].MarkerType);
 							markerSize = base.SetMarkerSize(this.Properties.SeriesStyle[i].MarkerSize,0.0025F);// new marker
 						}
 							//if marker type is multimarker the appointed markertype become:
 							//marker number = number of series
 							//marker type are the sequence of the required markertype
-						else if (this.Style.ScatterProperties.MultiMarker == true)
+						else if (this.BaseChartStyle.ScatterProperties.MultiMarker == true)
 						{
 							// MultiMarker gives series i the i-th name in the MarkerType enum.
 							// More series than enum members would run past the end of markerName.
@@ -622,7 +622,7 @@ namespace Valdezo.Charts.Scatter
 						}
 						else
 						{
-							this.marker = MarkerFactory.MakeMarker(this.Style.MarkerProperties.MarkerType);
+							this.marker = MarkerFactory.MakeMarker(this.BaseChartStyle.MarkerProperties.MarkerType);
 							markerSize = base.SetMarkerSize(this.BaseChartStyle.MarkerProperties.MarkerSize, 0.0025F);
 						}
 
@@ -675,14 +675,14 @@ namespace Valdezo.Charts.Scatter
 						// axis MapValue used by Render.
 						unit.X = (float)this.DetectXLog(datapoint[General,j]);
 						unit.Y = (float)this.DetectYLog(datapoint[General+1,j]);
-						Point pnt = ((Graphics2D)plot).World2Screen(unit,out scale);
+						Point pnt = ((Graphics2D)plot).World2Screen(unit,ref scale);
 						point[i,j] = pnt; 
 					}
 					General += 2;
 				}
 			
 				//Draw Line Section
-				if(this.Style.ScatterProperties.Series == true)
+				if(this.BaseChartStyle.ScatterProperties.Series == true)
 				{
 					for (int i=0; i < m/2; i++)
 					{
@@ -697,13 +697,13 @@ namespace Valdezo.Charts.Scatter
 					}
 				}
 					//scatter plot with no series just a line going through all the datapoints
-				else if (this.Style.ScatterProperties.ShowLine == true)
+				else if (this.BaseChartStyle.ScatterProperties.ShowLine == true)
 				{
 					for (int i=0; i < m/2; i++)
 					{
-						pen.Color = this.Style.ScatterProperties.LineColor;
-						pen.Width = (float)this.Style.ScatterProperties.LineThickness;
-						pen.DashStyle =  this.Style.ScatterProperties.LineStyle;
+						pen.Color = this.BaseChartStyle.ScatterProperties.LineColor;
+						pen.Width = (float)this.BaseChartStyle.ScatterProperties.LineThickness;
+						pen.DashStyle =  this.BaseChartStyle.ScatterProperties.LineStyle;
 						for (int j=1; j< n; j++)
 							g.DrawLine(pen, point[i,j-1], point[i,j]);
 					}
@@ -715,30 +715,30 @@ namespace Valdezo.Charts.Scatter
 				{
 					for (int j = 0; j < n; j++)
 					{
-						if (this.Style.ScatterProperties.Series == true)
+						if (this.BaseChartStyle.ScatterProperties.Series == true)
 						{
-							this.marker = MarkerFactory.MakeMarker(this.Style.ScatterProperties.SeriesStyle[i].MarkerType);
-							markerSize = this.Style.ScatterProperties.SeriesStyle[i].MarkerSize;
+							this.marker = MarkerFactory.MakeMarker(this.BaseChartStyle.ScatterProperties.SeriesStyle[i].MarkerType);
+							markerSize = this.BaseChartStyle.ScatterProperties.SeriesStyle[i].MarkerSize;
 						}
 							//if marker type is multimarker the appointed markertype becomes:
 							//marker number = number of series
 							//marker type are the sequence of the required markertype
-						else if (this.Style.ScatterProperties.MultiMarker == true)
+						else if (this.BaseChartStyle.ScatterProperties.MultiMarker == true)
 						{
 							this.marker  = MarkerFactory.MakeMarker((MarkerType)Enum.Parse(typeof(MarkerType),markerName[i]));
-							markerSize = this.Style.MarkerProperties.MarkerSize;
+							markerSize = this.BaseChartStyle.MarkerProperties.MarkerSize;
 						}
 						else
 						{
-							this.marker = MarkerFactory.MakeMarker(this.Style.MarkerProperties.MarkerType);
-							markerSize = this.Style.MarkerProperties.MarkerSize;
+							this.marker = MarkerFactory.MakeMarker(this.BaseChartStyle.MarkerProperties.MarkerType);
+							markerSize = this.BaseChartStyle.MarkerProperties.MarkerSize;
 						}
 						// scale holds only the value from the last World2Screen call, so one flag
 						// decides for every marker.
 						if (scale == true)
 						{
-							if (this.Style.ScatterProperties.Series == true)
-								this.marker.Draw(g,markerSize,point[i,j],this.Style.ScatterProperties.SeriesStyle[i].SeriesColor);
+							if (this.BaseChartStyle.ScatterProperties.Series == true)
+								this.marker.Draw(g,markerSize,point[i,j],this.BaseChartStyle.ScatterProperties.SeriesStyle[i].SeriesColor);
 							else 
 								this.marker.Draw(g,markerSize, point[i,j],this.GetStyleColor(i));
 						}

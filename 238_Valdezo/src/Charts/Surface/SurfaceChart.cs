@@ -10,7 +10,7 @@ using System.Windows.Forms;
 
 namespace Valdezo.Charts.Surface
 {
-	public class SurfaceChart : Valdezo.Charts.BaseChart
+	public partial class SurfaceChart : Valdezo.Charts.BaseChart
 	{	
 		private float[,]		datapoint;
 		

@@ -2,7 +2,6 @@ namespace Valdezo.Data.DataSet {
     using System;
     using System.Data;
     using System.Reflection;
-    using Valdezo.Charting;
     using Valdezo.Data.DataSet;
     using Valdezo.Utils.Debug;
 

@@ -579,7 +579,7 @@ namespace Valdezo.Elements.Background
 									GraphicsPath graphicsPath = new GraphicsPath();
 									graphicsPath.AddEllipse(centerX - width / 2f, centerY - height / 2f, width, height);
 									PathGradientBrush pathGradientBrush = new PathGradientBrush(graphicsPath);
-									pathGradientBrush.BrabeRen = new PointF(centerX, centerY);
+									pathGradientBrush.CenterPoint = new PointF(centerX, centerY);
 									pathGradientBrush.CenterColor = Color.FromArgb(alpha, ForeColor);
 									pathGradientBrush.SurroundColors = new Color[1]
 									{
@@ -605,7 +605,7 @@ namespace Valdezo.Elements.Background
 									GraphicsPath graphicsPath = new GraphicsPath();
 									graphicsPath.AddEllipse(centerX - diameter / 2f, centerY - diameter / 2f, diameter, diameter);
 									PathGradientBrush pathGradientBrush = new PathGradientBrush(graphicsPath);
-									pathGradientBrush.BrabeRen = new PointF(centerX, centerY);
+									pathGradientBrush.CenterPoint = new PointF(centerX, centerY);
 									pathGradientBrush.CenterColor = Color.FromArgb(alpha, ForeColor);
 									pathGradientBrush.SurroundColors = new Color[1]
 									{
@@ -632,7 +632,7 @@ namespace Valdezo.Elements.Background
 									PathGradientBrush pathGradientBrush = new PathGradientBrush(points, WrapMode.TileFlipXY);
 									float centerX = gradient.Center.X * 0.01f * (rectangle.Left + rectangle.Right);
 									float centerY = gradient.Center.Y * 0.01f * (rectangle.Top + rectangle.Bottom);
-									pathGradientBrush.BrabeRen = new PointF(centerX, centerY);
+									pathGradientBrush.CenterPoint = new PointF(centerX, centerY);
 									pathGradientBrush.CenterColor = Color.FromArgb(alpha, ForeColor);
 									pathGradientBrush.SurroundColors = new Color[1]
 									{
@@ -649,7 +649,7 @@ namespace Valdezo.Elements.Background
 									PathGradientBrush pathGradientBrush = new PathGradientBrush(graphicsPath);
 									float centerX = gradient.Center.X * 0.01f * (rectangle.Left + rectangle.Right);
 									float centerY = gradient.Center.Y * 0.01f * (rectangle.Top + rectangle.Bottom);
-									pathGradientBrush.BrabeRen = new PointF(centerX, centerY);
+									pathGradientBrush.CenterPoint = new PointF(centerX, centerY);
 									pathGradientBrush.CenterColor = Color.FromArgb(alpha, ForeColor);
 									if (gradient.SurroundColors == null)
 									{
@@ -861,7 +861,7 @@ namespace Valdezo.Elements.Background
 									GraphicsPath graphicsPath = new GraphicsPath();
 									graphicsPath.AddEllipse(centerX - width / 2f, centerY - height / 2f, width, height);
 									PathGradientBrush pathGradientBrush = new PathGradientBrush(graphicsPath);
-									pathGradientBrush.BrabeRen = new PointF(centerX, centerY);
+									pathGradientBrush.CenterPoint = new PointF(centerX, centerY);
 									pathGradientBrush.CenterColor = Color.FromArgb(alpha, ForeColor);
 									pathGradientBrush.SurroundColors = new Color[1]
 									{
@@ -888,7 +888,7 @@ namespace Valdezo.Elements.Background
 									GraphicsPath graphicsPath = new GraphicsPath();
 									graphicsPath.AddEllipse(centerX - diameter / 2f, centerY - diameter / 2f, diameter, diameter);
 									PathGradientBrush pathGradientBrush = new PathGradientBrush(graphicsPath);
-									pathGradientBrush.BrabeRen = new PointF(centerX, centerY);
+									pathGradientBrush.CenterPoint = new PointF(centerX, centerY);
 									pathGradientBrush.CenterColor = Color.FromArgb(alpha, ForeColor);
 									pathGradientBrush.SurroundColors = new Color[1]
 									{
@@ -911,7 +911,7 @@ namespace Valdezo.Elements.Background
 									PathGradientBrush pathGradientBrush = new PathGradientBrush(points, WrapMode.TileFlipXY);
 									float centerX = gradient.Center.X * 0.01f * (bound.Left + bound.Right);
 									float centerY = gradient.Center.Y * 0.01f * (bound.Top + bound.Bottom);
-									pathGradientBrush.BrabeRen = new PointF(centerX, centerY);
+									pathGradientBrush.CenterPoint = new PointF(centerX, centerY);
 									pathGradientBrush.CenterColor = Color.FromArgb(alpha, ForeColor);
 									pathGradientBrush.SurroundColors = new Color[1]
 									{
@@ -929,7 +929,7 @@ namespace Valdezo.Elements.Background
 									PathGradientBrush pathGradientBrush = new PathGradientBrush(graphicsPath);
 									float centerX = gradient.Center.X * 0.01f * (bound.Left + bound.Right);
 									float centerY = gradient.Center.Y * 0.01f * (bound.Top + bound.Bottom);
-									pathGradientBrush.BrabeRen = new PointF(centerX, centerY);
+									pathGradientBrush.CenterPoint = new PointF(centerX, centerY);
 									pathGradientBrush.CenterColor = Color.FromArgb(alpha, ForeColor);
 									if (gradient.SurroundColors == null)
 									{
@@ -1139,7 +1139,7 @@ namespace Valdezo.Elements.Background
 									GraphicsPath graphicsPath = new GraphicsPath();
 									graphicsPath.AddEllipse(centerX - width / 2f, centerY - height / 2f, width, height);
 									PathGradientBrush pathGradientBrush = new PathGradientBrush(graphicsPath);
-									pathGradientBrush.BrabeRen = new PointF(centerX, centerY);
+									pathGradientBrush.CenterPoint = new PointF(centerX, centerY);
 									pathGradientBrush.CenterColor = Color.FromArgb(alpha, ForeColor);
 									pathGradientBrush.SurroundColors = new Color[1]
 									{
@@ -1166,7 +1166,7 @@ namespace Valdezo.Elements.Background
 									GraphicsPath graphicsPath = new GraphicsPath();
 									graphicsPath.AddEllipse(centerX - diameter / 2f, centerY - diameter / 2f, diameter, diameter);
 									PathGradientBrush pathGradientBrush = new PathGradientBrush(graphicsPath);
-									pathGradientBrush.BrabeRen = new PointF(centerX, centerY);
+									pathGradientBrush.CenterPoint = new PointF(centerX, centerY);
 									pathGradientBrush.CenterColor = Color.FromArgb(alpha, ForeColor);
 									pathGradientBrush.SurroundColors = new Color[1]
 									{
@@ -1189,7 +1189,7 @@ namespace Valdezo.Elements.Background
 									PathGradientBrush pathGradientBrush = new PathGradientBrush(points, WrapMode.TileFlipXY);
 									float centerX = gradient.Center.X * 0.01f * (bounds.Left + bounds.Right);
 									float centerY = gradient.Center.Y * 0.01f * (bounds.Top + bounds.Bottom);
-									pathGradientBrush.BrabeRen = new PointF(centerX, centerY);
+									pathGradientBrush.CenterPoint = new PointF(centerX, centerY);
 									pathGradientBrush.CenterColor = Color.FromArgb(alpha, ForeColor);
 									pathGradientBrush.SurroundColors = new Color[1]
 									{
@@ -1207,7 +1207,7 @@ namespace Valdezo.Elements.Background
 									PathGradientBrush pathGradientBrush = new PathGradientBrush(graphicsPath);
 									float centerX = gradient.Center.X * 0.01f * (bounds.Left + bounds.Right);
 									float centerY = gradient.Center.Y * 0.01f * (bounds.Top + bounds.Bottom);
-									pathGradientBrush.BrabeRen = new PointF(centerX, centerY);
+									pathGradientBrush.CenterPoint = new PointF(centerX, centerY);
 									pathGradientBrush.CenterColor = Color.FromArgb(alpha, ForeColor);
 									if (gradient.SurroundColors == null)
 									{

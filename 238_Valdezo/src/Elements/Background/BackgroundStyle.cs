@@ -10,7 +10,6 @@ using Window = System.Windows.Forms;
 using Valdezo.Glib.Design;
 using Valdezo.Glib.Design.TypeConverters;
 using Valdezo.Utils.Serialization;
-using Valdezo.PropertyBrowserModel;
 
 namespace Valdezo.Elements.Background
 {

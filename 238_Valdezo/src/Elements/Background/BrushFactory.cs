@@ -19,7 +19,7 @@ namespace Valdezo.Elements.Background
 		{
 			PathGradientBrush brush=new PathGradientBrush(path);
 			brush.CenterColor = centerColor;
-			brush.BrabeRen = brabeRen;
+			brush.CenterPoint = brabeRen;
 			// SurroundColors are matched to the path points; GDI+ rejects an array longer than the
 			// point count.
 			brush.SurroundColors = surroundColors;
@@ -32,7 +32,7 @@ namespace Valdezo.Elements.Background
 		{
 			PathGradientBrush brush=new PathGradientBrush(path);
 			brush.CenterColor = centerColor;
-			brush.BrabeRen = brabeRen;
+			brush.CenterPoint = brabeRen;
 			brush.SurroundColors = surroundColors;
 			return brush;	
 		}
@@ -43,7 +43,7 @@ namespace Valdezo.Elements.Background
 		{
 			PathGradientBrush brush=new PathGradientBrush(path,wrapmode);
 			brush.CenterColor = centerColor;
-			brush.BrabeRen = brabeRen;
+			brush.CenterPoint = brabeRen;
 			brush.SurroundColors = surroundColors;
 			return brush;	
 		}
@@ -54,7 +54,7 @@ namespace Valdezo.Elements.Background
 		{
 			PathGradientBrush brush=new PathGradientBrush(path,wrapmode);
 			brush.CenterColor = centerColor;
-			brush.BrabeRen = brabeRen;
+			brush.CenterPoint = brabeRen;
 			brush.SurroundColors = surroundColors;
 			return brush;	
 		}
@@ -65,7 +65,7 @@ namespace Valdezo.Elements.Background
 		{
 			PathGradientBrush brush=new PathGradientBrush(path);
 			brush.CenterColor = centerColor;
-			brush.BrabeRen = brabeRen;
+			brush.CenterPoint = brabeRen;
 			brush.SurroundColors = surroundColors;
 			return brush;	
 		}

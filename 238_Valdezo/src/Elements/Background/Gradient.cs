@@ -8,9 +8,7 @@ namespace Valdezo.Elements.Background
 
 	using Valdezo.Glib.Design;
 	using Valdezo.Utils.Serialization;
-	using Valdezo.Utils.Serialization.Xml;
 	using Valdezo.Utils.Debug;
-	using Valdezo.Utils.Validation;
 
 	[TypeConverter(typeof(ExpandableObjectConverter))]
 	public sealed partial class Gradient : IStyleSerializer

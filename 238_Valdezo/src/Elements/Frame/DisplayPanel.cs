@@ -10,7 +10,6 @@ namespace Valdezo.Elements.Frame
 
 	using Valdezo.Utils.Debug;
 	using Valdezo.Utils.Serialization;
-	using Valdezo.Utils.Serialization.Xml;
 
 	using Valdezo.Glib.Drawing.Drawing3D;
 	using Valdezo.Glib.Drawing;

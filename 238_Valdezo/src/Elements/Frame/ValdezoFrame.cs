@@ -11,11 +11,8 @@ using Valdezo.Glib.Styles;
 using Valdezo.Utils;
 using Valdezo.Utils.Resource;
 using Valdezo.Utils.Debug;
-using Valdezo.Glib.Design.Services;
 
 using Valdezo.Elements.Background;
-using Valdezo.Elements.Background.Design;
-using Valdezo.Glib.Drawing.Brushes;
 
 namespace Valdezo.Elements.Frame
 {

@@ -15,7 +15,7 @@ namespace Valdezo.Elements.GuideLine
 	/// Provides a guide line element drawn over a plot.
 	/// </summary>
 	[TypeConverter(typeof(ExpandableObjectConverter))]
-	public  class GuideLine
+	public  partial class GuideLine
 	{
 		#region Event
 			public event EventHandler StyleChanged ;

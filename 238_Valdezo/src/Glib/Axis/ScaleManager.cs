@@ -4,7 +4,7 @@ using Valdezo.Glib.Axis.Label;
 
 namespace Valdezo.Glib.Axis 
 {
-	public class ScaleManager 
+	public partial class ScaleManager 
 	{
 		private bool autoIncrease;
 		private bool autoScale;
@@ -237,7 +237,7 @@ namespace Valdezo.Glib.Axis
 			return Math.Pow(logbase, power); 
 		}
  
-		internal AutoLabelTypes DetectedVerticalOverlap(Valdezo.Glib.Drawing.Plot plot, Graphics g, AxisLabels label, LabelFormat labelFormat, AxisLabelStyle labelStyle) 
+		internal static AutoLabelTypes DetectedVerticalOverlap(Valdezo.Glib.Drawing.Plot plot, Graphics g, AxisLabels label, LabelFormat labelFormat, AxisLabelStyle labelStyle) 
 		{
 			float fontHeight = 0f;
 			float tickness = 0f;

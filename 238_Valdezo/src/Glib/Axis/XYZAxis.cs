@@ -7,17 +7,9 @@ using System.Drawing.Drawing2D;
 using Valdezo.Utils.Debug;
 
 using Valdezo.Glib;
-using Valdezo.Glib.Geometry;
-using Valdezo.Glib.Geometry.Interpolation;
-using Valdezo.Glib.General;
-using Valdezo.Glib.Collections;
 using Valdezo.Glib.Drawing;
 using Valdezo.Glib.Drawing.Drawing3D;
-using Valdezo.Glib.Axis.Grid;
-using Valdezo.Glib.Axis.Tick;
 using Valdezo.Glib.Axis.Label;
-using Valdezo.Glib.Axis.Anchor;
-using Valdezo.Glib.Drawing.Color;
 
 #endregion
 
@@ -128,7 +120,7 @@ namespace Valdezo.Glib.Axis
 				xLabels = axisX.GenerateLabel();
 				if( xLabels != null ){
 					// Tick X
-					if( axisX.Style.MajorTickMark != TickMarks.None ){
+					if( axisX.Style.MajorTickMark != TickMark.None ){
 						if( axis ){
 							axisPen.Color = axisX.Style.Color;
 							for( i = 0 ; i < xLabels.Count ; i ++){
@@ -198,7 +190,7 @@ namespace Valdezo.Glib.Axis
 				yLabels = axisY.GenerateLabel();
 				if( yLabels != null ){
 					// Tick Y
-					if( axisY.Style.MajorTickMark != TickMarks.None ){
+					if( axisY.Style.MajorTickMark != TickMark.None ){
 						if( axis ){
 							axisPen.Color = axisY.Style.Color;
 							for( i = 0 ; i < yLabels.Count ; i ++){
@@ -267,7 +259,7 @@ namespace Valdezo.Glib.Axis
 				// Z 軸にそったラベルを作成
 				zLabels = axisZ.GenerateLabel();
 				if( zLabels != null ){
-					if( axisZ.Style.MajorTickMark != TickMarks.None ){
+					if( axisZ.Style.MajorTickMark != TickMark.None ){
 						if( axis ){
 							axisPen.Color = axisZ.Style.Color;
 							for( i = 0 ; i < zLabels.Count ; i ++){
@@ -350,7 +342,7 @@ namespace Valdezo.Glib.Axis
 			int i ;
 			// X Axis
 			if( axisX.Style.Visible ){
-				if( axisX.Style.MajorTickMark != TickMarks.None ){
+				if( axisX.Style.MajorTickMark != TickMark.None ){
 					// X軸にそったLabelを作成
 					threeDPen.Color = axisX.Style.Color;
 					xLabels = axisX.GenerateLabel();
@@ -372,7 +364,7 @@ namespace Valdezo.Glib.Axis
 			}
 			// Y Axis
 			if( axisY.Style.Visible ){
-				if( axisY.Style.MajorTickMark != TickMarks.None ){
+				if( axisY.Style.MajorTickMark != TickMark.None ){
 					// Y軸にそったLabelを作成
 					threeDPen.Color = axisY.Style.Color;
 					yLabels = axisY.GenerateLabel();
@@ -394,7 +386,7 @@ namespace Valdezo.Glib.Axis
 			}
 			// Z Axis
 			if( axisZ.Style.Visible ){
-				if( axisZ.Style.MajorTickMark != TickMarks.None ){
+				if( axisZ.Style.MajorTickMark != TickMark.None ){
 					// Z 軸にそったラベルを作成
 					threeDPen.Color = axisZ.Style.Color;
 					zLabels = axisZ.GenerateLabel();

@@ -9,10 +9,6 @@ using Valdezo.Elements.Legend;
 using Valdezo.Elements.Markers;
 using Valdezo.Elements.Frame;
 using Valdezo.Elements.Background;
-using Valdezo.Elements.Background.Pattern;
-using Valdezo.Elements.Background.DataObject;
-using Valdezo.Elements.Background.Style;
-using Valdezo.Elements.Background.Frame;
 using Valdezo.Glib.Container.Layout;
 namespace Valdezo.Glib.Drawing
 {
@@ -108,7 +104,7 @@ namespace Valdezo.Glib.Drawing
             PathGradientBrush pb = new PathGradientBrush(gp);
             // Places the gradient centre at the origin of the device space, not at the rectangle's
             // centre.
-            pb.BrabeRen = new Point(0, 0);
+            pb.CenterPoint = new Point(0, 0);
             pb.CenterColor = shadowColor;
             pb.FocusScales = new PointF(ratio, ratio);
             pb.SurroundColors = new Color[]{Color.Transparent};
@@ -346,7 +342,7 @@ namespace Valdezo.Glib.Drawing
             else brabeRen = Graphics2D.PointinArc(new PointF((bound.Left + bound.Right) / 2, (bound.Top + bound.Bottom) / 2), (float)Math.Min(bound.Width, bound.Height) / 2, 180 - shadowAngle);
 
             PathGradientBrush pp = new PathGradientBrush(gp);
-            pp.BrabeRen = brabeRen;
+            pp.CenterPoint = brabeRen;
             pp.CenterColor = Color.WhiteSmoke;
             pp.FocusScales = new PointF(ratioX, ratioY);
             pp.SurroundColors = new Color[] { shadowColor };
@@ -377,7 +373,7 @@ namespace Valdezo.Glib.Drawing
             else brabeRen = Graphics2D.PointinArc(new PointF((bound.Left + bound.Right) / 2, (bound.Top + bound.Bottom) / 2), (float)Math.Min(bound.Width, bound.Height) / 2, 180 - shadowAngle);
 
             PathGradientBrush pp = new PathGradientBrush(gp);
-            pp.BrabeRen = brabeRen;
+            pp.CenterPoint = brabeRen;
             pp.CenterColor = Color.Transparent;
             pp.FocusScales = new PointF(ratioX, ratioY);
             pp.SurroundColors = new Color[] { shadowColor };
@@ -473,7 +469,7 @@ namespace Valdezo.Glib.Drawing
                         GraphicsPath gp = new GraphicsPath();
                         gp.AddEllipse(bound);
                         PathGradientBrush gradient = new PathGradientBrush(gp);
-                        gradient.BrabeRen = new PointF((bound.Left + bound.Right) / 2, (bound.Top + bound.Bottom) / 2);
+                        gradient.CenterPoint = new PointF((bound.Left + bound.Right) / 2, (bound.Top + bound.Bottom) / 2);
                         gradient.CenterColor = Color.White;
                         gradient.SurroundColors = item.SymbolColors;
                         g.FillEllipse(gradient, bound);

@@ -6,7 +6,6 @@ using System.Xml;
 using System.Collections;
 using System.Windows.Forms;
 using Valdezo.Utils.Serialization;
-using Valdezo.Utils.Collections;
 using Valdezo.Glib.Drawing.Drawing3D;
 using Valdezo.Glib.Design;
 using Valdezo.Glib.Design.UIEditors;

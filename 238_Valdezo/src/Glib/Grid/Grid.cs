@@ -2,7 +2,6 @@ using System;
 using System.ComponentModel;
 using System.Drawing;
 using System.Drawing.Drawing2D;
-using Valdezo.Glib.Design.Component;
 using Valdezo.Glib.Design.UIEditors;
 
 namespace  Valdezo.Glib.Grid

@@ -7,6 +7,7 @@ using System.Xml;
 
 using Valdezo.Utils.Serialization;
 using Valdezo.Utils.Debug;
+using Valdezo.Glib.Container;
 
 using Valdezo.Charts;
 using Valdezo.Charts.Custom;

@@ -4,8 +4,6 @@ using System.Xml;
 using System.Collections;
 using System.ComponentModel;
 using Valdezo.Utils.Serialization;
-using Valdezo.Utils.Collections;
-using Valdezo.Glib.Graphics.Serialization;
 
 namespace Valdezo.Glib.Styles
 {

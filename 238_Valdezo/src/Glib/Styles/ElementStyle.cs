@@ -5,7 +5,6 @@ using System.ComponentModel;
 using System.ComponentModel.Design.Serialization;
 using System.Runtime.CompilerServices;
 
-using Valdezo.Utility;
 using Valdezo.Elements.Background;
 
 namespace Valdezo.Glib.Styles

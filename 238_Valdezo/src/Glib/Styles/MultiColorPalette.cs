@@ -1,8 +1,5 @@
 using System.Drawing;
-using Valdezo.Glib.Antialised.Drawing;
 using Valdezo.Utils.Serialization;
-using Valdezo.Utils.Collections;
-using Valdezo.Glib.Graphics.Serialization;
 
 namespace Valdezo.Glib.Styles
 {

@@ -1,5 +1,4 @@
 using System.Drawing;
-using Valdezo.Glib.Antialised.Drawing;
 
 namespace Valdezo.Glib.Styles
 {

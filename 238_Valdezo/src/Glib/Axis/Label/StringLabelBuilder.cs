@@ -25,11 +25,11 @@ namespace Valdezo.Glib.Axis.Label
 			return Value.ToString();
 		}
 
-		public override string ToString(Valdezo.Utils.Format.LabelFormat labelFormat)
+		public override string ToString(Valdezo.Glib.Axis.Label.LabelFormat labelFormat)
 		{
 			// General, or an unset format, shows the raw value text with no conversion.
-			if (labelFormat.Format == Valdezo.Utils.Format.FormatType.General
-				|| labelFormat.Format == default(Valdezo.Utils.Format.FormatType))
+			if (labelFormat.Format == Valdezo.Glib.Axis.Label.FormatType.General
+				|| labelFormat.Format == default(Valdezo.Glib.Axis.Label.FormatType))
 				return Value.ToString();
 			
 			return labelFormat.Convert(Value);
@@ -79,7 +79,7 @@ namespace Valdezo.Glib.Axis.Label
 						value += 1;
 					else
 						value += (int)increase;
-					if (style.AxisType == AxisType.X)
+					if (style.AxisType == AxisTypes.Horizontal)
 						pos.X += increase;
 					else
 						pos.Y += increase;

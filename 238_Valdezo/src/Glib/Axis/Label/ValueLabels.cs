@@ -19,7 +19,7 @@ namespace Valdezo.Glib.Axis.Label
 			return max;
 		}
 
-        public override string GetMaxString(Valdezo.Utils.Format.LabelFormat labelFormat)
+        public override string GetMaxString(Valdezo.Glib.Axis.Label.LabelFormat labelFormat)
         {
             string max = string.Empty;
             for (int i = 0; i < Count; i++)

@@ -6,8 +6,6 @@ using System.Web.UI;
 using Valdezo.Glib.Axis;
 using Valdezo.Glib.Drawing;
 using Valdezo.Glib.Container;
-using Valdezo.Glib.Container.DataPoint;
-using Valdezo.Glib.Container.Series;
 
 namespace Valdezo.Glib.Container.Layout
 {

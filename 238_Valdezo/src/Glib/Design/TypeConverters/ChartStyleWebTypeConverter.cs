@@ -3,6 +3,7 @@ using System.Drawing.Drawing2D;
 using System.ComponentModel;
 using System.Windows.Forms;
 using Valdezo.Utils.Debug;
+using Valdezo.Glib.Container;
 using Valdezo.Glib.Design.Attributes;
 
 

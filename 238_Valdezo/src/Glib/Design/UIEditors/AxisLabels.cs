@@ -8,7 +8,6 @@ using System.Windows.Forms.Design;
 using System.Drawing.Drawing2D;
 using System.Windows;
 using System.Drawing.Design;
-using Valdezo.Elements.Axes;
 
 namespace Valdezo.Glib.Design.UIEditors
 {

@@ -7,7 +7,6 @@ using System.ComponentModel.Design;
 using System.Drawing.Design;
 using System.Windows.Forms.Design;
 
-using Valdezo.Glib.Category;
 using Valdezo.Glib.Drawing.Drawing3D;
 
 namespace Valdezo.Glib.Design.UIEditors

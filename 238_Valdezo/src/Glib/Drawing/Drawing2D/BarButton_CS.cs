@@ -114,7 +114,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
             // transform is unchanged afterwards.
             GraphicsState formState = g.Save();
 
-            // The path is built at the origin and placed by this translation, so BrabeRen is
+            // The path is built at the origin and placed by this translation, so CenterPoint is
             // relative to the button.
             g.TranslateTransform(this.location.X, this.location.Y);
 
@@ -137,7 +137,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
                 // This is a second pass over the solid fill. It lays a translucent white-to-grey
                 // gradient on top to give the glossy look.
                 pgb.CenterColor = Color.FromArgb(128, Color.White);
-                pgb.BrabeRen = new PointF(width / 2.0F, height / 2.0F);
+                pgb.CenterPoint = new PointF(width / 2.0F, height / 2.0F);
                 pgb.FocusScales = new PointF(focusScale, focusScale);
                 // One surround colour is used for every point on the path edge.
                 pgb.SurroundColors = new Color[] { Color.FromArgb(100, 128, 128, 128) };
@@ -202,7 +202,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
                        = new System.Drawing.Drawing2D.PathGradientBrush(gpath))
                 {
                     pgb.CenterColor = Color.FromArgb(128, Color.White);
-                    pgb.BrabeRen = new PointF(width / 2.0F, height / 2.0F);
+                    pgb.CenterPoint = new PointF(width / 2.0F, height / 2.0F);
                     pgb.FocusScales = new PointF(focusScale, focusScale);
                     pgb.SurroundColors = new Color[] { Color.FromArgb(100, 128, 128, 128) };
                     g.FillPath(pgb, gpath);
@@ -238,7 +238,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
                 // No FocusScales is set here, so the gradient runs from the centre all the way to
                 // the ellipse edge.
                 pgb.CenterColor = Color.FromArgb(128, Color.White);
-                pgb.BrabeRen = new PointF(width / 2.0F, height / 2.0F);
+                pgb.CenterPoint = new PointF(width / 2.0F, height / 2.0F);
                 pgb.SurroundColors = new Color[] { Color.FromArgb(100, 128, 128, 128) };
                 g.FillPath(pgb, gpath);
             }
@@ -271,7 +271,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
             {
 
                 pgb.CenterColor = Color.FromArgb(128, Color.White);
-                pgb.BrabeRen = new PointF(rect.Width / 2.0F, rect.Height / 2.0F);
+                pgb.CenterPoint = new PointF(rect.Width / 2.0F, rect.Height / 2.0F);
                 pgb.SurroundColors = new Color[] { Color.FromArgb(100, 128, 128, 128) };
                 g.FillPath(pgb, gpath);
             }

@@ -243,7 +243,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
             // translucent grey at the rim gives the round shading.
             PathGradientBrush gradientBrush = new PathGradientBrush(gp);
             gradientBrush.CenterColor = Color.FromArgb(128, Color.White);
-            gradientBrush.BrabeRen = new PointF(left + rect.Width / 2.0f, top + rect.Height / 2.0f);
+            gradientBrush.CenterPoint = new PointF(left + rect.Width / 2.0f, top + rect.Height / 2.0f);
             gradientBrush.SurroundColors = new Color[] { Color.FromArgb(100, Color.FromArgb(128, 128, 128)) };
             g.FillPath(gradientBrush, gp);
             gradientBrush.Dispose();
@@ -301,7 +301,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
 
                 PathGradientBrush gradientBrush = new PathGradientBrush(gp);
                 gradientBrush.CenterColor = Color.FromArgb(128, Color.White);
-                gradientBrush.BrabeRen = new PointF(newRect.Width / 2.0f, newRect.Height / 2.0f);
+                gradientBrush.CenterPoint = new PointF(newRect.Width / 2.0f, newRect.Height / 2.0f);
                 // On a rect narrower than 20 pixels at 0% the focus scale goes negative.
                 gradientBrush.FocusScales = new PointF(1.0f - (float)roundHeight * 2.0f / newRect.Width, 1.0f - (float)roundHeight * 2.0f / newRect.Height);
                 gradientBrush.SurroundColors = new Color[] { Color.FromArgb(100, Color.FromArgb(128, 128, 128)) };
@@ -363,7 +363,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
 
                 PathGradientBrush gradientBrush = new PathGradientBrush(gp);
                 gradientBrush.CenterColor = Color.FromArgb(128, Color.White);
-                gradientBrush.BrabeRen = new PointF(newRect.Width / 2.0f, newRect.Height / 2.0f);
+                gradientBrush.CenterPoint = new PointF(newRect.Width / 2.0f, newRect.Height / 2.0f);
                 gradientBrush.FocusScales = new PointF(1.0f - (float)roundHeight * 2.0f / newRect.Width, 1.0f - (float)roundHeight * 2.0f / newRect.Height);
                 gradientBrush.SurroundColors = new Color[] { Color.FromArgb(100, Color.FromArgb(128, 128, 128)) };
                 g.FillPath(gradientBrush, gp);

@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Drawing.Drawing2D;
 using System.Drawing.Text;
 using Valdezo.Glib.Drawing.Drawing3D;
-using Valdezo.Glib.Drawing.Geometry;
 using Valdezo.Elements.Background;
 using Valdezo.Advanced;
 
@@ -14,7 +13,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
 	/// Drawing tool class that provides a 2D plane
 	/// that can perform drawing functions
 	/// </summary>
-	public class Graphics2D : Plot, IDisposable
+	public partial class Graphics2D : Plot, IDisposable
 	{
 
 		/// <summary>
@@ -67,6 +66,7 @@ namespace Valdezo.Glib.Drawing.Drawing2D
 		public override RectangleF WorldBound
 		{
 			get{ return worldBound; }
+			set{ worldBound = value; }
 		}
 
 		/// <summary>

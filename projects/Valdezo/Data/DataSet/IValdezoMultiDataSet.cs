@@ -1,0 +1,12 @@
+using System;
+using System.Collections;
+using System.ComponentModel;
+using System.Drawing;
+using System.Drawing.Drawing2D;
+
+namespace Valdezo.Data.DataSet
+{
+	public interface IValdezoMultiDataSet : ValdezoDataSet
+	{
+	}
+}

@@ -1,0 +1,10 @@
+using System;
+using System.Collections;
+using System.ComponentModel;
+using System.Drawing;
+using System.Drawing.Drawing2D;
+
+namespace Valdezo.Elements.Label
+{
+	public interface IValdezoLabel { }
+}

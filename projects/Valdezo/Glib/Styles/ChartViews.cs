@@ -1,0 +1,10 @@
+using System;
+using System.Collections;
+using System.ComponentModel;
+using System.Drawing;
+using System.Drawing.Drawing2D;
+
+namespace Valdezo.Glib.Styles
+{
+	public enum ChartViews { View2D, View3D, Real3D }
+}

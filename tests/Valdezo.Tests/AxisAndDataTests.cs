@@ -1,0 +1,110 @@
+using System;
+using System.Data;
+using System.Drawing;
+using Valdezo.Data.DataSet;
+using Valdezo.Glib.Axis;
+using Valdezo.Glib.Axis.Label;
+using Xunit;
+
+/// <summary>The axis scale and label calculations, and the conversions of data into chart data sets.</summary>
+public class AxisAndDataTests
+{
+    [Fact]
+    public void AutoScale_RoundsTheRangeOutwardAndStepsByATenthOfIt()
+    {
+        ScaleInfo scale = new ScaleManager().CalculateScale(AxisLabelTypes.ValueLabel, AxisScaleTypes.Auto, 47, 3, 1, 10, false);
+
+        Assert.Equal(2, scale.Start);
+        Assert.Equal(52, scale.Stop);
+        Assert.Equal(5, scale.Scale);
+    }
+
+    [Fact]
+    public void LogScale_WidensTheRangeToWholePowersOfTheBase()
+    {
+        ScaleInfo scale = new ScaleManager().CalculateScale(AxisLabelTypes.ValueLabel, AxisScaleTypes.Log, 350, 20, 1, 10, true);
+
+        Assert.Equal(10, scale.Start, 6);
+        Assert.Equal(1000, scale.Stop, 6);
+        Assert.Equal(1, scale.Scale);
+    }
+
+    [Fact]
+    public void UnitScale_RejectsAStepLongerThanTheRange()
+    {
+        Assert.Throws<ArgumentException>(() =>
+            new ScaleManager().CalculateScale(AxisLabelTypes.ValueLabel, AxisScaleTypes.Unit, 10, 5, 6, 10, true));
+    }
+
+    [Fact]
+    public void NumericLabels_StandAtEveryStepSpacedByTheStepInPixels()
+    {
+        XYAxisStyle style = new XYAxisStyle { AxisType = AxisTypes.Horizontal };
+        AxisLabels labels = new NumbericLabelBuilder(new ScaleInfo(AxisScaleTypes.Auto, 0, 50, 10), style,
+            new RectangleF(20, 0, 500, 100), 0.1).GetInstance();
+
+        Assert.Equal(6, labels.Count);
+        for (int i = 0; i < labels.Count; i++)
+        {
+            Assert.Equal(i * 10.0, (double)labels[i].Value);
+            Assert.Equal(20 + i * 100, labels[i].Location.X, 3);
+        }
+    }
+
+    [Fact]
+    public void TwoDimensionalArray_BecomesAMultiArrayOfColumnsByRowsWithItsLabels()
+    {
+        double[,] values = { { 1, 2, 3 }, { -4, 5, 6 } };
+        ValdezoDataSet data = new AutoDataSet(new[] { "r0", "r1", "r2" }, new[] { "c0", "c1" }, values).GetValdezoDataSet();
+
+        Assert.IsType<ValdezoMultiArray>(data);
+        Assert.Equal(2, data.GetColumnCount());
+        Assert.Equal(3, data.GetRowCount());
+        Assert.Equal(6, data.GetValue(1, 2));
+        Assert.Equal("c1", data.GetColumnLabel(1));
+        Assert.Equal("r2", data.GetRowLabel(2));
+        Assert.Equal(-4, data.GetDataMin());
+        Assert.Equal(6, data.GetDataMax());
+    }
+
+    [Fact]
+    public void DataTable_IsReadWithItsFirstColumnAsTheRowLabels()
+    {
+        DataSet set = new DataSet();
+        DataTable table = set.Tables.Add("Sales");
+        table.Columns.Add("Quarter", typeof(string));
+        table.Columns.Add("North", typeof(double));
+        table.Columns.Add("South", typeof(double));
+        table.Rows.Add("Q1", 12.0, 8.0);
+        table.Rows.Add("Q2", 19.0, 11.0);
+
+        ValdezoDataSet data = new AutoDataSet(set).GetValdezoDataSet();
+
+        Assert.IsType<ValdezoMultiDataSet>(data);
+        Assert.Equal(3, data.GetColumnCount());
+        Assert.Equal(2, data.GetRowCount());
+        Assert.Equal("Q2", data.GetRowLabel(1));
+        Assert.Equal("South", data.GetColumnLabel(2));
+        Assert.Equal(11, data.GetValue(2, 1));
+        Assert.Equal(8, data.GetDataMin());
+        Assert.Equal(19, data.GetDataMax());
+    }
+
+    [Fact]
+    public void Layout_WithSeriesInRows_TransposesTheDataAndARangeSelectsColumns()
+    {
+        double[,] values = { { 1, 2, 3 }, { 4, 5, 6 }, { 7, 8, 9 } };
+        ValdezoDataSet data = new AutoDataSet(values).GetValdezoDataSet();
+
+        ValdezoDataFilter rows = new ValdezoDataFilter(data, new ValdezoDataLayout { DataSeriesInRows = true });
+        for (int c = 0; c < 3; c++)
+            for (int r = 0; r < 3; r++)
+                Assert.Equal(data.GetValue(r, c), rows.GetValue(c, r));
+
+        // A range names source column positions; "1-2" keeps the columns at positions 1 and 2.
+        ValdezoDataFilter range = new ValdezoDataFilter(data, new ValdezoDataLayout { DataColumnsRange = "1-2" });
+        Assert.Equal(2, range.GetColumnCount());
+        Assert.Equal(data.GetValue(1, 0), range.GetValue(0, 0));
+        Assert.Equal(data.GetValue(2, 2), range.GetValue(1, 2));
+    }
+}

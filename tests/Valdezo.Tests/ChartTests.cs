@@ -1,0 +1,176 @@
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Drawing.Imaging;
+using System.IO;
+using Valdezo.Data.DataSet;
+using Valdezo.Glib;
+using Valdezo.Glib.Container;
+using Valdezo.Utils.HitTest;
+using Xunit;
+
+/// <summary>
+/// Each chart kind as a form holds it: a ValdezoChart of that kind, bound to a data set, drawn,
+/// then read back through the hit regions it laid out or the pixels it drew.
+/// </summary>
+public class ChartTests
+{
+    static readonly double[,] Sales = { { 12, 19, 7, 15 }, { 8, 11, 14, 6 } };
+    static readonly double[] Shares = { 40, 25, 20, 15 };
+
+    static ValdezoChart Chart(ChartTypes type, Action<ValdezoChart> setUp = null)
+    {
+        ValdezoChart chart = new ValdezoChart { Chart = type, Size = new Size(450, 350) };
+        chart.ChartControl.ToolTip.Active = true;
+        if (setUp != null) setUp(chart);
+        AutoDataSet data = type == ChartTypes.Pie || type == ChartTypes.Doughnut
+            ? new AutoDataSet(new[] { "A", "B", "C", "D" }, new[] { "Share" }, Shares)
+            : new AutoDataSet(new[] { "Q1", "Q2", "Q3", "Q4" }, new[] { "North", "South" }, Sales);
+        chart.BindData(data.GetValdezoDataSet(), new ValdezoDataLayout());
+        return chart;
+    }
+
+    static Bitmap Draw(ValdezoChart chart)
+    {
+        MemoryStream ms = new MemoryStream();
+        chart.ChartControl.ExportImage(ms, ImageFormat.Png);
+        ms.Position = 0;
+        return new Bitmap(ms);
+    }
+
+    static Dictionary<Point, RectangleF> Regions(ValdezoChart chart)
+    {
+        Dictionary<Point, RectangleF> regions = new Dictionary<Point, RectangleF>();
+        for (int i = 0; i < chart.ChartControl.ToolTip.Count; i++)
+        {
+            HitTestInfo hit = chart.ChartControl.ToolTip[i];
+            regions[new Point(hit.ColumnNumber, hit.RowNumber)] = hit.Path.GetBounds();
+        }
+        return regions;
+    }
+
+    [Fact]
+    public void VerticalBarChart_PutsEachCategorysBarsSideBySideAtHeightsScaledToTheirValues()
+    {
+        ValdezoChart chart = Chart(ChartTypes.VerticalBar);
+        Draw(chart).Dispose();
+        Dictionary<Point, RectangleF> bars = Regions(chart);
+
+        Assert.Equal(8, bars.Count);
+        float pixelsPerUnit = bars[new Point(1, 0)].Height / 19f;
+        for (int category = 0; category < 4; category++)
+        {
+            RectangleF north = bars[new Point(category, 0)], south = bars[new Point(category, 1)];
+            Assert.Equal(north.Right, south.Left, 0);
+            Assert.Equal(north.Width, south.Width, 0);
+            Assert.Equal(north.Bottom, south.Bottom, 0);
+            Assert.Equal(Sales[0, category] * pixelsPerUnit, north.Height, 0);
+            Assert.Equal(Sales[1, category] * pixelsPerUnit, south.Height, 0);
+            if (category > 0) Assert.True(north.Left > bars[new Point(category - 1, 1)].Right);
+        }
+    }
+
+    [Fact]
+    public void StackedVerticalBars_SitEachOnTheOneBelowAtTheSamePlace()
+    {
+        ValdezoChart chart = Chart(ChartTypes.VerticalBar, c => c.Style.BarProperties.Stacked = true);
+        Draw(chart).Dispose();
+        Dictionary<Point, RectangleF> bars = Regions(chart);
+
+        for (int category = 0; category < 4; category++)
+        {
+            RectangleF north = bars[new Point(category, 0)], south = bars[new Point(category, 1)];
+            Assert.Equal(north.Left, south.Left, 0);
+            Assert.Equal(north.Top, south.Bottom, 0);
+        }
+        // The tallest stack, 19 + 11, now sets the top of the value axis.
+        RectangleF top = bars[new Point(1, 1)];
+        Assert.True(top.Top < bars[new Point(3, 1)].Top);
+    }
+
+    [Fact]
+    public void LineChart_PlacesPointsAtEvenCategoryStepsAndAtHeightsLinearInTheirValues()
+    {
+        ValdezoChart chart = Chart(ChartTypes.Line);
+        Draw(chart).Dispose();
+        Dictionary<Point, RectangleF> points = Regions(chart);
+
+        Assert.Equal(8, points.Count);
+        Func<int, int, PointF> at = (series, category) =>
+        {
+            RectangleF r = points[new Point(series, category)];
+            return new PointF(r.X + r.Width / 2, r.Y + r.Height / 2);
+        };
+        float step = at(0, 1).X - at(0, 0).X;
+        float pixelsPerUnit = (at(0, 2).Y - at(0, 1).Y) / (19f - 7f);
+        for (int category = 0; category < 4; category++)
+            for (int series = 0; series < 2; series++)
+            {
+                Assert.InRange(at(series, category).X - (at(0, 0).X + category * step), -1.5f, 1.5f);
+                Assert.InRange(at(series, category).Y - (at(0, 1).Y + (19 - Sales[series, category]) * pixelsPerUnit), -1.5f, 1.5f);
+            }
+    }
+
+    [Fact]
+    public void PieChart_GivesEachSliceAnAngleInProportionToItsValue()
+    {
+        ValdezoChart chart = Chart(ChartTypes.Pie);
+        Draw(chart).Dispose();
+        List<HitTestInfo> slices = new List<HitTestInfo>();
+        RectangleF pie = RectangleF.Empty;
+        for (int i = 0; i < chart.ChartControl.ToolTip.Count; i++)
+        {
+            slices.Add(chart.ChartControl.ToolTip[i]);
+            RectangleF b = chart.ChartControl.ToolTip[i].Path.GetBounds();
+            pie = pie.IsEmpty ? b : RectangleF.Union(pie, b);
+        }
+
+        Assert.Equal(4, slices.Count);
+        PointF center = new PointF(pie.X + pie.Width / 2, pie.Y + pie.Height / 2);
+        float radius = Math.Min(pie.Width, pie.Height) / 2;
+        double start = 0;
+        for (int i = 0; i < 4; i++)
+        {
+            double sweep = Shares[i] / 100 * 360;
+            double middle = (start + sweep / 2) * Math.PI / 180;
+            PointF inside = new PointF(center.X + (float)(Math.Cos(middle) * radius * 0.6), center.Y + (float)(Math.Sin(middle) * radius * 0.6));
+            for (int j = 0; j < 4; j++)
+                Assert.Equal(i == j, slices[j].HitTest(inside));
+            start += sweep;
+        }
+    }
+
+    [Fact]
+    public void DoughnutChart_DrawsARingAroundAnEmptyCentreWithSlicesInValueOrder()
+    {
+        ValdezoChart chart = Chart(ChartTypes.Doughnut);
+        Color[] palette = chart.Style.ColorPalette.Palettes;
+        using (Bitmap bmp = Draw(chart))
+        {
+            Rectangle ring = Rectangle.Empty;
+            for (int x = 0; x < bmp.Width; x++)
+                for (int y = 0; y < bmp.Height; y++)
+                    if (IsColor(bmp.GetPixel(x, y), palette[0]) || IsColor(bmp.GetPixel(x, y), palette[1]))
+                        ring = ring.IsEmpty ? new Rectangle(x, y, 1, 1) : Rectangle.Union(ring, new Rectangle(x, y, 1, 1));
+            PointF center = new PointF(ring.X + ring.Width / 2f, ring.Y + ring.Height / 2f);
+            float radius = Math.Min(ring.Width, ring.Height) / 2f;
+
+            Color hole = bmp.GetPixel((int)center.X, (int)center.Y);
+            for (int i = 0; i < palette.Length; i++) Assert.False(IsColor(hole, palette[i]));
+            double start = 0;
+            for (int i = 0; i < 4; i++)
+            {
+                double sweep = Shares[i] / 100 * 360;
+                double middle = (start + sweep / 2) * Math.PI / 180;
+                Color c = bmp.GetPixel((int)(center.X + Math.Cos(middle) * radius * 0.85), (int)(center.Y + Math.Sin(middle) * radius * 0.85));
+                Assert.True(IsColor(c, palette[i]), "slice " + i + " drew " + c);
+                start += sweep;
+            }
+        }
+    }
+
+    static bool IsColor(Color pixel, Color expected)
+    {
+        return Math.Abs(pixel.R - expected.R) < 8 && Math.Abs(pixel.G - expected.G) < 8 && Math.Abs(pixel.B - expected.B) < 8;
+    }
+}
