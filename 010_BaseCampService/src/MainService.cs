@@ -1706,7 +1706,7 @@ namespace BaseCampService
         {
             try
             {
-                string sBase = System.IO.Path.GetFullPath(BaseFolder).TrimEnd('\\') + "\\";
+                string sBase = System.IO.Path.GetFullPath(BaseFolder).TrimEnd(System.IO.Path.DirectorySeparatorChar) + System.IO.Path.DirectorySeparatorChar;
                 string sFull = System.IO.Path.GetFullPath(FilePath);
                 return sFull.StartsWith(sBase, StringComparison.OrdinalIgnoreCase);
             }

@@ -1,0 +1,8 @@
+namespace BaseCampCommon
+{
+    public enum AutoloaderProcessType
+    {
+        Autoloader,
+        AutoloaderUpdater
+    }
+}

@@ -1,0 +1,8 @@
+using System.Collections.Generic;
+
+namespace BaseCampCommon
+{
+    public class BaseCampFileList : List<BaseCampFile>
+    {
+    }
+}

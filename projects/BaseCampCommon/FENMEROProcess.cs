@@ -1,0 +1,66 @@
+using System;
+using System.Collections.Generic;
+using System.Diagnostics;
+
+namespace BaseCampCommon
+{
+    /// <summary>Starts a FENMERO client program of a client folder.</summary>
+    public static class FENMEROProcess
+    {
+        public enum Application
+        {
+            Braberen,
+            Autoloader,
+            AutoloaderUpdater
+        }
+
+        /// <summary>The program's file name in a client folder.</summary>
+        private static string GetExecutableName(Application TargetApp)
+        {
+            switch (TargetApp)
+            {
+                case Application.Autoloader:
+                    return "Autoloader.exe";
+                case Application.AutoloaderUpdater:
+                    return "AutoloaderUpdater.exe";
+                default:
+                    return "ParadigmPlus.exe";
+            }
+        }
+
+        /// <summary>Starts the program with the arguments: user name, password, then the additional parameters.</summary>
+        public static FENMEROLaunchProcessResult Launch(FENMEROLaunchProcessParams Params)
+        {
+            List<string> oArgs = new List<string>();
+            oArgs.Add(Quote(Params.UserName));
+            oArgs.Add(Quote(Params.Password));
+            oArgs.AddRange(Params.AdditionalParamaters);
+
+            Process oProcess = new Process();
+            oProcess.StartInfo.FileName = LocalPath(Params.LocationOfExecutable + "\\" + GetExecutableName(Params.TargetApp));
+            oProcess.StartInfo.WorkingDirectory = LocalPath(Params.LocationOfExecutable);
+            oProcess.StartInfo.Arguments = string.Join(" ", oArgs.ToArray());
+            oProcess.StartInfo.UseShellExecute = false;
+            oProcess.Start();
+
+            FENMEROLaunchProcessResult oResult = new FENMEROLaunchProcessResult();
+            if (Params.IncludeProcessInResults)
+                oResult.Process = oProcess;
+            else
+                oProcess.Dispose();
+            return oResult;
+        }
+
+        private static string Quote(string Value)
+        {
+            if (string.IsNullOrEmpty(Value)) return "\"\"";
+            return Value.IndexOf(' ') >= 0 ? "\"" + Value + "\"" : Value;
+        }
+
+        /// <summary>The Windows path as this machine names it (a new process does not see Mono's path mapping).</summary>
+        private static string LocalPath(string WindowsPath)
+        {
+            return System.IO.Path.DirectorySeparatorChar == '\\' ? WindowsPath : WindowsPath.Replace('\\', '/');
+        }
+    }
+}

@@ -1,0 +1,8 @@
+namespace BaseCampCommon
+{
+    public class UserInfo
+    {
+        public string UserName = string.Empty;
+        public string Password = string.Empty;
+    }
+}

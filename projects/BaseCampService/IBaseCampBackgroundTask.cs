@@ -1,0 +1,8 @@
+namespace BaseCampService.BackgroundTask
+{
+    /// <summary>A background task plug-in that BaseCampBackgroundTaskManager loads and runs on its interval.</summary>
+    public interface IBaseCampBackgroundTask
+    {
+        void Run();
+    }
+}

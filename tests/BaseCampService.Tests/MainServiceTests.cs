@@ -1,0 +1,121 @@
+using System;
+using System.IO;
+using System.Reflection;
+using System.ServiceProcess;
+using System.Threading;
+using BaseCampCommon;
+using BaseCampService;
+using Xunit;
+
+namespace BaseCampService.Tests
+{
+    public class MainServiceTests
+    {
+        /// <summary>
+        /// Starts the service as Program does from a console, for a new Base Camp folder whose advanced options
+        /// set the Autoloader window; the web services are down (a closed port) and the options let the Autoloader run anyway.
+        /// </summary>
+        /// <returns>The last Autoloader run that the service wrote to BaseCampInfo.enc.</returns>
+        private static DateTime RunServiceWithAutoloaderWindow(DateTime StartTime, DateTime EndTime, int WaitMS)
+        {
+            string sAppPath = Path.Combine(Path.GetTempPath(), "BaseCampTest" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(Path.Combine(sAppPath, "ServiceLogs"));
+            File.WriteAllText(Path.Combine(sAppPath, "BaseCampAdvancedOptions.xml"),
+                "<BaseCampAdvancedOptions><StartupDelayMinutes>0</StartupDelayMinutes><RunAutoloaderEvenIfWebServicesDown>true</RunAutoloaderEvenIfWebServicesDown>"
+                + "<AutoloaderStartTime>" + StartTime.ToString("HH:mm:ss") + "</AutoloaderStartTime><AutoloaderEndTime>" + EndTime.ToString("HH:mm:ss")
+                + "</AutoloaderEndTime><DisableAutoFindProcess>true</DisableAutoFindProcess></BaseCampAdvancedOptions>");
+
+            // the web services: a closed port of this machine
+            File.WriteAllText(Path.Combine(sAppPath, "DevConfig.xml"), "<DevConfig><WebServices>http://127.0.0.1:9/BaseCampServices.asmx</WebServices></DevConfig>");
+
+            MainService oService = new MainService(new LogFile(Path.Combine(Path.Combine(sAppPath, "ServiceLogs"), "error.log")), sAppPath);
+            typeof(ServiceBase).GetMethod("OnStart", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, new object[] { new string[0] });
+
+            BaseCampAppInfo oInfo = new BaseCampAppInfo();
+            for (int i = 0; i < WaitMS / 100 && oInfo.LastAutoload == DateTime.MinValue; i++)
+            {
+                Thread.Sleep(100);
+                try
+                {
+                    oInfo.LoadFromConfig(sAppPath + "\\BaseCampInfo.enc");
+                }
+                catch (Exception)
+                {
+                    // being written
+                }
+            }
+
+            typeof(ServiceBase).GetMethod("OnStop", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, null);
+            try
+            {
+                Directory.Delete(sAppPath, true);
+            }
+            catch (IOException)
+            {
+            }
+            return oInfo.LastAutoload;
+        }
+
+        [Fact]
+        public void AutoloaderTimerRunsInsideItsWindow()
+        {
+            DateTime dtNow = DateTime.Now;
+            Assert.NotEqual(DateTime.MinValue, RunServiceWithAutoloaderWindow(dtNow.AddHours(-1), dtNow.AddHours(1), 10000));
+        }
+
+        [Fact]
+        public void AutoloaderTimerWaitsOutsideItsWindow()
+        {
+            DateTime dtNow = DateTime.Now;
+            Assert.Equal(DateTime.MinValue, RunServiceWithAutoloaderWindow(dtNow.AddHours(2), dtNow.AddHours(3), 3000));
+        }
+
+        [Fact]
+        public void AutoloaderArgumentsForCurrentClientOnTerminalServer()
+        {
+            ClientConfig oRec = new ClientConfig();
+            oRec.UserName = "demo";
+            oRec.Password = "secret";
+            oRec.Version = "3.5.3027.100";
+            BaseCampAdvancedOptions oOptions = new BaseCampAdvancedOptions();
+            oOptions.RunningOnTerminalServer = true;
+
+            FENMEROLaunchProcessParams oParams = MainService.ReturnArgsForAutoloader(oRec, oOptions, false, AutoloaderProcessType.Autoloader);
+
+            Assert.Equal(FENMEROProcess.Application.Autoloader, oParams.TargetApp);
+            Assert.Equal("demo", oParams.UserName);
+            Assert.Equal("secret", oParams.Password);
+            Assert.Equal(new[] { "BC", "1", "skipuserinteractionui", "terminalserver" }, oParams.AdditionalParamaters.ToArray());
+        }
+
+        [Fact]
+        public void AutoloaderUpdaterArgumentsForOldClient()
+        {
+            ClientConfig oRec = new ClientConfig();
+            oRec.Version = "3019.101";
+
+            FENMEROLaunchProcessParams oParams = MainService.ReturnArgsForAutoloader(oRec, null, true, AutoloaderProcessType.AutoloaderUpdater);
+
+            Assert.Equal(FENMEROProcess.Application.AutoloaderUpdater, oParams.TargetApp);
+            Assert.Equal(new[] { "Me", "1", "\"\"" }, oParams.AdditionalParamaters.ToArray());
+        }
+
+        [Fact]
+        public void IntegrationLicenceRefusedWithoutLicence()
+        {
+            string sFile = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".config.enc");
+            BaseCampIntegrationLicense oLicence = new BaseCampIntegrationLicense();
+            oLicence.LoadFromConfig(sFile);
+            Assert.False(oLicence.Licensed);
+
+            // a licence for an integration but no users is no licence
+            oLicence.IntegrationName = "Dealer";
+            oLicence.WriteConfig(sFile);
+            BaseCampIntegrationLicense oLoaded = new BaseCampIntegrationLicense();
+            oLoaded.LoadFromConfig(sFile);
+            Assert.Equal("Dealer", oLoaded.IntegrationName);
+            Assert.False(oLoaded.Licensed);
+            File.Delete(sFile);
+        }
+    }
+}
