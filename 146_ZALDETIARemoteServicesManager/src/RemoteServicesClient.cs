@@ -56,13 +56,13 @@ namespace ZALDETIA.RemoteServicesManager
 				string sXML = null;
 				TormeVex.Security.Encryption oEncrypt = new TormeVex.Security.Encryption();
 				sTmpAppPath = typeof(RemoteServicesClient).Assembly.Location;
-				// Keeps the folder part of the assembly path without its trailing backslash, e.g.
+				// Keeps the folder part of the assembly path without its trailing separator, e.g.
 				// C:\App\Tools.dll becomes C:\App.
-				sTmpAppPath = sTmpAppPath.Substring(0, sTmpAppPath.LastIndexOf(@"\"));
+				sTmpAppPath = sTmpAppPath.Substring(0, sTmpAppPath.LastIndexOf(Path.DirectorySeparatorChar));
 				sAppPath = sTmpAppPath;
 
 
-				string sFileName = sTmpAppPath + @"\RemoteServices.config.enc";
+				string sFileName = Path.Combine(sTmpAppPath, "RemoteServices.config.enc");
 				// With no encrypted file present, sXML stays null and the list stays empty without
 				// any error.
 				if(File.Exists(sFileName))

@@ -285,7 +285,7 @@ namespace ZALDETIA.Integrations
                 {
                     // With no export folder configured, the file goes to the folder the running
                     // assembly was loaded from.
-                    csvFileExportPath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase);
+                    csvFileExportPath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
                 }
                 //process the current Quote
                 ProcessQuote(Path.Combine(csvFileExportPath, Quote.QuoteNumber + ".csv"));
