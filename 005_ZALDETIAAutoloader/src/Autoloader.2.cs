@@ -4,6 +4,7 @@ using System.IO;
 using System.Linq;
 using ZALDETIA.AutoloaderLib;
 using ZALDETIA.AutoloaderLib.Shared;
+using ZALDETIA.Autoloader.Shared;
 
 namespace ZALDETIA.Autoloader
 {
@@ -513,7 +514,7 @@ namespace ZALDETIA.Autoloader
             return allSuccess;
         }
 
-        private bool GetChunkedNZippedPKFiles(AutoloaderStatusThreadHelper ThreadHelper, String sTempPath, bool bUsingPkDownloadThread, FileStructList PKFileList, BrandVersionList BrandVersions, BrandVersionList MissingBrands, AutoloaderServerSideUpdateRecord updateRecord, bool GetPatchFiles, List<int> BrandsToSkip, List<int> BrandsProcessedByManualFiles, bool failPKDownloadIfManagedPKNotAvailable)
+        private bool GetChunkedNZippedPKFiles(AutoloaderStatusThreadHelper ThreadHelper, String sTempPath, bool bUsingPkDownloadThread, FileStructList PKFileList, BrandVersionList BrandVersions, BrandVersionList MissingBrands, AutoloaderServerSideUpdateRecord updateRecord, bool GetPatchFiles, List<int> BrandsToSkip, List<int> BrandsProcessedByManualFiles, bool failPKDownloadIfManagedPKNotAvailable = false)
         {
             bool bRetVal = true;
 

@@ -8,6 +8,7 @@ using System.Management;
 using System.Runtime.InteropServices;
 using ZALDETIA.AutoloaderLib;
 using ZALDETIA.AutoloaderLib.Shared;
+using ZALDETIA.Autoloader.Shared;
 
 namespace ZALDETIA.Autoloader
 {
@@ -503,7 +504,7 @@ namespace ZALDETIA.Autoloader
                         // On the service, a brand counts as covered by a patch when it is already
                         // at the requested PK version and has patch files.
                         brandsToSkip = new List<int>();
-                        List<BrandVersion> bvsToCheck = oAutoloaderLib.GetAccessibleBrandVersions(BrandVersions, MissingBrands != null, BrandVersionList.GetBrandIDs(MissingBrands));
+                        List<BrandVersion> bvsToCheck = new List<BrandVersion>(oAutoloaderLib.GetAccessibleBrandVersions(BrandVersions, MissingBrands != null, BrandVersionList.GetBrandIDs(MissingBrands)));
 
                         foreach (BrandVersion brandVersion in bvsToCheck)
                         {

@@ -7,7 +7,7 @@ using System.Text.RegularExpressions;
 
 namespace ZALDETIA.AutoloaderLib
 {
-    public class Encryption
+    public partial class Encryption
     {
         private string Key;
 

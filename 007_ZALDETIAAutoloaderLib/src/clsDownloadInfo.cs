@@ -5,7 +5,7 @@ namespace ZALDETIA.AutoloaderLib
 	/// <summary>
 	/// Summary description for clsDownloadInfo.
 	/// </summary>
-	public class clsDownloadInfo
+	public partial class clsDownloadInfo
 	{
         // Define the 90kb chunk downloaded
         private const int CHUNK_SIZE_KB = 90;

@@ -5,8 +5,6 @@ using System.Security.Authentication;
 using System.Security.Principal;
 using System.Windows.Forms;
 using System.Xml.Serialization;
-using Autoloader.PluginUtilities;
-using BinaryDiff.Core;
 namespace ZALDETIA.AutoloaderLib
 {
     /// <summary>

@@ -19,11 +19,7 @@ namespace ZALDETIA.AutoloaderLib
     using Microsoft.Win32;
     using Ionic.Zip;
     using ZALDETIA.Autoloader;
-    using ZALDETIA.Autoloader.AutoloaderDataAccessManagerLib;
     using ZALDETIA.Autoloader.Shared;
-    using ZALDETIA.Autoloader.Shared.Common;
-    using WeltaRia;
-    using BinaryDiff;
     #endregion
     public partial class AutoloaderLib
     {
@@ -651,7 +647,7 @@ namespace ZALDETIA.AutoloaderLib
         public bool SQLToAccessPasswordMatchesLocalBraberen(DBStruct db)
         {
             //we can't control the passwords on sql or orale, just return that correct password was given
-            if (db.DatabaseType == ZALDETIA.Autoloader.DataAccessLibDBSys.DBSys.MS_ACCESS)
+            if (db.DatabaseType == DataProviderType.OleDb)
                 return true;
 
             // MS_ACCESS entries return true above without any comparison. For the rest,
@@ -668,7 +664,7 @@ namespace ZALDETIA.AutoloaderLib
         {
             // MS_ACCESS entries store nothing, matching the check in
             // SQLToAccessPasswordMatchesLocalBraberen.
-            if (db.DatabaseType == ZALDETIA.Autoloader.DataAccessLibDBSys.DBSys.MS_ACCESS)
+            if (db.DatabaseType == DataProviderType.OleDb)
                 return;
 
             LocalDatabaseHelper.SaveSQLToAccessPasswordToDB(m_eDataProviderType, Connection_String, db.DBPath, db.Password, db.PasswordAccessKey);

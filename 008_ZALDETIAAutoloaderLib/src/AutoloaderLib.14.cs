@@ -14,9 +14,7 @@ using System.Xml;
 using System.Xml.Linq;
 using System.Runtime.InteropServices;
 using ZALDETIA.Autoloader;
-using BinaryDiff;
 using Ionic.Zip;
-using ZALDETIA.AutoloaderLib.Common;
 
 using System.Data.Common;
 using ZALDETIA.AutoloaderLib;

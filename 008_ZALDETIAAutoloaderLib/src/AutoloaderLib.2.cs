@@ -9,7 +9,6 @@ using System.Security.AccessControl;
 using ZALDETIA.Autoloader;
 using ZALDETIA.AutoloaderLib;
 using ZALDETIA.Autoloader.Shared;
-using zaldetia.solroren.database;
 
 namespace ZALDETIA.AutoloaderLib
 {

@@ -14,7 +14,6 @@ using Ionic.Zip;
 using ZALDETIA;
 using ZALDETIA.AutoloaderLib;
 using ZALDETIA.Autoloader;
-using ZALDETIA.AutoloaderLib.SharedClasses;
 
 namespace ZALDETIA.AutoloaderLib
 {
@@ -373,7 +372,7 @@ namespace ZALDETIA.AutoloaderLib
         {
             string CompareAllManifests = "";
             string BraberenManifest = "";
-            Autoloader.ApplicationList aplApplications = new Autoloader.ApplicationList();
+            ApplicationList aplApplications = new ApplicationList();
             aplApplications.LoadSerialization(xmlApplications);
 
             this.GetAutoloaderFiles();
@@ -381,7 +380,7 @@ namespace ZALDETIA.AutoloaderLib
 
             for (int CntApp = 0; CntApp < aplApplications.Count; CntApp++)
             {
-                Autoloader.clsApplication application = (Autoloader.clsApplication)aplApplications[CntApp];
+                clsApplication application = (clsApplication)aplApplications[CntApp];
                 // An application counts as installed only when its InstallName exists under
                 // RootDirectory. Other applications are not compared.
                 FileInfo AppFile = new FileInfo(RootDirectory + "\\" + application.InstallName);
@@ -507,7 +506,7 @@ namespace ZALDETIA.AutoloaderLib
                 debugDir = debugDir.Substring(0, debugDir.LastIndexOf("\\"));
             }
 
-            Autoloader.ApplicationList aplApplications = new Autoloader.ApplicationList();
+            ApplicationList aplApplications = new ApplicationList();
             aplApplications.LoadSerialization(xmlApplications);
 
             this.GetAutoloaderFiles();

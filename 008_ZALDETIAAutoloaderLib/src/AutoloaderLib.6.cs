@@ -3,7 +3,6 @@ using System.Collections;
 using System.Windows.Forms;
 using System.Xml.Schema;
 using ZALDETIA.Autoloader.Shared;
-using ZALDETIA.AUtoloader.Process;
 using Microsoft.Win32;
 
 namespace ZALDETIA.AutoloaderLib

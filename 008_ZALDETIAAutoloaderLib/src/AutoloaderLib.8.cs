@@ -20,7 +20,6 @@ using Microsoft.Win32;
 using Ionic.Zip;
 using Ionic.Zlib;
 using System.Globalization;
-using ZALDETIA.LanguageResources;
 
 
 #endregion Using Directives

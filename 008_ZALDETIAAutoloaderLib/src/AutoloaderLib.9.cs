@@ -2,7 +2,6 @@ using System;
 using System.Xml;
 using System.Security.Cryptography;
 using System.IO;
-using AutoloaderUtils;
 using ZALDETIA.Autoloader;
 using System.Diagnostics;
 using System.Xml.Serialization;
@@ -16,13 +15,9 @@ using System.Threading;
 using Ionic.Zip;
 using System.Text.RegularExpressions;
 using System.Management;
-using IAutoloader;
-using ZALDETIADataManager;
-using PKZIPCsharp;
 using System.DirectoryServices;
 using Microsoft.Win32;
 using ZALDETIA.Autoloader.Shared;
-using ZALDETIADocumentLib;
 
 namespace ZALDETIA.AutoloaderLib
 {
@@ -871,7 +866,7 @@ namespace ZALDETIA.AutoloaderLib
             String ConfigPath = typeof(AutoloaderLib).Assembly.Location;
             // The config file sits beside this assembly. TerminalServerPathsConfig is appended
             // with no separator, so it has to start with a backslash.
-            ConfigPath = ConfigPath.Substring(0, ConfigPath.LastIndexOf("\\"));//get the service directory path
+            ConfigPath = Path.GetDirectoryName(ConfigPath);//get the service directory path
             ConfigPath += TerminalServerPathsConfig;//set the full path to the file
 
             //if the file exists, load the config, otherwise we will use defaults.
@@ -976,7 +971,7 @@ namespace ZALDETIA.AutoloaderLib
 		{
 			// ServerFile is appended directly, so the root must end with a separator or ServerFile
 			// must start with one.
-			FileInfo oFile = new FileInfo(LocalRootPath + ServerFile);
+			FileInfo oFile = new FileInfo(ToLocalPath(LocalRootPath + ServerFile));
 			if (!oFile.Exists)
 			{
 				return;
@@ -1045,7 +1040,7 @@ namespace ZALDETIA.AutoloaderLib
 			w.WriteStartElement("file");
             //no need to write the mapped drive letter for local dir check
             //include the relative path to the file on the server.
-            string NameAttribute = oFile.FullName.Replace(LocalRootPath, "");
+            string NameAttribute = ServerFile;
             w.WriteAttributeString("name", NameAttribute);
 
             //17.00.08 TFS 39924 - Use Hash instead of Version

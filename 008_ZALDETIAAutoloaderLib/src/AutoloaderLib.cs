@@ -9,8 +9,6 @@ using System.Security.Cryptography;
 using System.DirectoryServices;
 using System.Runtime.InteropServices;
 using ZALDETIA.Autoloader;
-using ZALDETIA.AutoloaderLib.SharedClasses;
-using ZALDETIA.IAutoloaderProcess;
 using System.Net;
 using System.Text.RegularExpressions;
 using System.Management;

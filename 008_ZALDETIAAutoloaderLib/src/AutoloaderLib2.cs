@@ -7,6 +7,7 @@ using System.Xml.Linq;
 using System.Windows.Forms;
 using ZALDETIA.Autoloader;
 using ZALDETIA.Autoloader.Shared;
+using ZALDETIA.AutoloaderLib.Shared;
 using System.Data;
 using System.Data.Common;
 using Ionic.Zip;
@@ -682,7 +683,7 @@ namespace ZALDETIA.AutoloaderLib
                 var missingFileError = new AutoloaderServerSideUpdateRecordList(this.SessionID);
                 // CompareAllManifests returns the merged manifest text. An empty result means
                 // there is nothing to update, and res stays false.
-                sError = ZALDETIA.AutoloaderLib.AutoloaderLib.CompareAllManifests(result, this.RootDirectory, SkipAutoloaderUpdater, false, this, ref ErrorMessages, ref FailedSections, ref cacheValidationErrors, ref missingFileError);
+                sError = CompareAllManifests(result, this.RootDirectory, SkipAutoloaderUpdater, false, this, ref ErrorMessages, ref FailedSections, ref cacheValidationErrors, ref missingFileError);
                 if (cacheValidationErrors.Count > 0)
                 {
                     foreach (AutoloaderServerSideUpdateRecord rec in cacheValidationErrors)

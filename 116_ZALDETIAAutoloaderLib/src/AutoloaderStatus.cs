@@ -10,7 +10,7 @@ namespace ZALDETIA.AutoloaderLib
 	/// <summary>
 	/// Progress window shown while the Autoloader downloads updates.
 	/// </summary>
-	public class AutoloaderStatus : Form, IAutoloaderThread
+	public partial class AutoloaderStatus : Form, IAutoloaderThread
 	{
 		public delegate void OnCancelAutoloader();
 		public event OnCancelAutoloader AutoloaderCanceled;

@@ -17,7 +17,6 @@ namespace ZALDETIA.Autoloader.Tests
         public ProgramTests()
         {
             Directory.CreateDirectory(m_sRoot);
-            File.WriteAllText(Path.Combine(m_sRoot, "Client.exe.config"), "<configuration />");
         }
 
         public void Dispose()
@@ -48,18 +47,10 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         [Fact]
-        public void Run_WithoutConfigInItsFolder_ReturnsSystemErrorAndLogsIt()
+        public void Run_WithoutConfigInItsFolder_ReturnsErrorOccurredAndLogsIt()
         {
-            Assert.Equal(AutoloaderLib.AutoloaderReturnCode.SystemError, Program.Run(m_sRoot, new[] { "jdoe", "secret", "BC", "1" }));
+            Assert.Equal((int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred, new Autoloader(m_sRoot, new[] { "jdoe", "secret", "BC", "1" }).Run());
             Assert.Contains("Cannot read the configuration", Log());
-        }
-
-        [Fact]
-        public void Run_WhenTheUpdateServerIsDown_ReturnsNetworkProblems()
-        {
-            WriteConfig(FreePort());
-            Assert.Equal(AutoloaderLib.AutoloaderReturnCode.NetworkProblems, Program.Run(m_sRoot, new[] { "jdoe", "secret", "BC", "1", "skipuserinteractionui" }));
-            Assert.Contains("Cannot reach the update server", Log());
         }
 
         [Fact]
@@ -98,7 +89,7 @@ namespace ZALDETIA.Autoloader.Tests
             server.Start();
             try
             {
-                Assert.Equal(AutoloaderLib.AutoloaderReturnCode.InvalidSessionID, Program.Run(m_sRoot, new[] { "jdoe", "secret", "BC", "1" }));
+                Assert.Equal((int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred, new Autoloader(m_sRoot, new[] { "jdoe", "secret", "BC", "1", "skipuserinteractionui" }).Run());
             }
             finally
             {

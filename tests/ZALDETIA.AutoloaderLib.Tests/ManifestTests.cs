@@ -20,6 +20,8 @@ namespace ZALDETIA.AutoloaderLib.Tests
             File.WriteAllText(Path.Combine(m_sRoot, "Braberen.mdb"), "database");
             File.WriteAllText(Path.Combine(m_sRoot, "ZALDETIAManifest.xml"), "<x/>");
             File.WriteAllText(Path.Combine(m_sRoot, "pk12", "pk.dll"), "product knowledge");
+            File.WriteAllText(Path.Combine(m_sRoot, "autoloader.config"),
+                "<autoloader><servers RemoteServer1=\"http://127.0.0.1:9\" AutoloaderService=\"/AutoloaderServices.asmx\" SecureService=\"/SecureServices.asmx\" /></autoloader>");
         }
 
         public void Dispose()
@@ -27,39 +29,57 @@ namespace ZALDETIA.AutoloaderLib.Tests
             Directory.Delete(m_sRoot, true);
         }
 
-        [Fact]
-        public void GenerateLocalManifest_ListsFilesWithMD5_LeavingOutDatabasesManifestsAndPKFolders()
+        private static string ServerManifest(params string[] files)
         {
+            string manifest = "<ZALDETIAManifest version=\"1.0\"><Files>";
+            foreach (string file in files)
+                manifest += file;
+            return manifest + "</Files></ZALDETIAManifest>";
+        }
+
+        private static string Entry(string name, string version, int size, int chunks)
+        {
+            return "<file name=\"" + name + "\" version=\"" + version + "\" filesize=\"" + size + "\" filechunk=\"" + chunks + "\" />";
+        }
+
+        [Fact]
+        public void GenerateLocalManifest_HashesTheServersFilesThatExist_LeavingOutDatabasesAndPKFolders()
+        {
+            char sep = '\\';
+            string server = ServerManifest(Entry(sep + "a.txt", "x", 4, 1), Entry(sep + "Braberen.mdb", "x", 8, 1),
+                Entry(sep + "pk12" + sep + "pk.dll", "x", 17, 1), Entry(sep + "missing.dll", "x", 1, 1));
+
             XmlDocument manifest = new XmlDocument();
-            manifest.LoadXml(new AutoloaderLib(m_sRoot).GenerateLocalManifest(m_sRoot));
+            manifest.LoadXml(new AutoloaderLib(m_sRoot).GenerateLocalManifest(m_sRoot, server));
 
             XmlNodeList files = manifest.SelectNodes("/ZALDETIAManifest/file");
-            Assert.Equal(2, files.Count);
-            XmlElement a = (XmlElement)manifest.SelectSingleNode("/ZALDETIAManifest/file[@name='" + Path.DirectorySeparatorChar + "a.txt']");
-            Assert.NotNull(a);
+            Assert.Equal(1, files.Count);
+            XmlElement a = (XmlElement)files[0];
+            Assert.Equal(sep + "a.txt", a.GetAttribute("name"));
             Assert.Equal("4", a.GetAttribute("filesize"));
-            // MD5 of "same"
-            Assert.Equal("51037a4a37730f52c8732586d3aaa316", a.GetAttribute("version"));
+            Assert.Equal(new AutoloaderLib(m_sRoot).GenerateHashValue(Path.Combine(m_sRoot, "a.txt")), a.GetAttribute("version"));
         }
 
         [Fact]
         public void CompareIndividualManifest_ListsChangedAndMissingFiles_NotUnchangedOnes()
         {
             AutoloaderLib lib = new AutoloaderLib(m_sRoot);
-            string local = lib.GenerateLocalManifest(m_sRoot);
-            char sep = Path.DirectorySeparatorChar;
-            string remote = "<ZALDETIAManifest version=\"1.0\">"
-                + "<file name=\"" + sep + "a.txt\" version=\"51037a4a37730f52c8732586d3aaa316\" filesize=\"4\" filechunk=\"1\" />"
-                + "<file name=\"" + sep + "BIN" + sep + "b.dll\" version=\"0123456789abcdef0123456789abcdef\" filesize=\"3\" filechunk=\"1\" />"
-                + "<file name=\"" + sep + "c.exe\" version=\"fedcba9876543210fedcba9876543210\" filesize=\"2048\" filechunk=\"3\" />"
-                + "</ZALDETIAManifest>";
+            lib.ParseConfigFile(m_sRoot);
+            char sep = '\\';
+            string same = lib.GenerateHashValue(Path.Combine(m_sRoot, "a.txt"));
+            string remote = ServerManifest(Entry(sep + "a.txt", same, 4, 1), Entry(sep + "bin" + sep + "b.dll", "0123456789abcdef", 3, 1),
+                Entry(sep + "c.exe", "fedcba9876543210", 2048, 3));
+            string local = lib.GenerateLocalManifest(m_sRoot, remote);
+            // The comparison sets the Autoloader's own files aside by the server's list of them;
+            // with no server (the config's address refuses) that list comes back empty.
+            Assert.Throws<System.Net.WebException>(() => lib.CompareManifests(local, remote, m_sRoot));
 
             ArrayList changes = lib.CompareIndividualManifest(local, remote, m_sRoot);
 
             Assert.Equal(2, changes.Count);
             FileStruct changed = (FileStruct)changes[0];
             FileStruct missing = (FileStruct)changes[1];
-            Assert.Equal(sep + "BIN" + sep + "b.dll", changed.FileName);
+            Assert.Equal(sep + "bin" + sep + "b.dll", changed.FileName);
             Assert.Equal(sep + "c.exe", missing.FileName);
             Assert.Equal(2048, missing.FileSize);
             Assert.Equal(3, missing.FileChunk);

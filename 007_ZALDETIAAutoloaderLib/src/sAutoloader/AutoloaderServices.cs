@@ -11,7 +11,7 @@ namespace ZALDETIA.AutoloaderLib.sAutoloader {
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
     [System.Web.Services.WebServiceBindingAttribute(Name="AutoloaderServicesSoap", Namespace="http://tempuri.org/")]
-    public class AutoloaderServices : System.Web.Services.Protocols.SoapHttpClientProtocol {
+    public partial class AutoloaderServices : System.Web.Services.Protocols.SoapHttpClientProtocol {
         
         /// <remarks/>
         public ZALDETIASoapHeader ZALDETIASoapHeaderValue;

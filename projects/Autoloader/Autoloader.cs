@@ -1,0 +1,317 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using System.Xml;
+using Ionic.Zlib;
+using ZALDETIA.AutoloaderLib;
+using ZALDETIA.AutoloaderLib.Resources;
+using ZALDETIA.Autoloader.Shared;
+
+namespace ZALDETIA.Autoloader
+{
+    /// <summary>
+    /// The Autoloader's state and run: it reads its config, checks the machine, signs in, has
+    /// AutoloaderLib compare the local files with the server's manifest (AutoloaderManifest.xml)
+    /// and downloads the files that changed. Its download helpers stand in the other pieces.
+    /// </summary>
+    public partial class Autoloader
+    {
+        private static readonly string AUTOLOADER_DISABLED_MESSAGE = Strings.AutoloaderDisabledMessage;
+
+        private readonly AutoloaderLib.AutoloaderLib oAutoloaderLib;
+        private readonly clsDownloadInfo m_oDownloadInfo = new clsDownloadInfo();
+        private readonly List<string> m_alPreviousTempDirectories = new List<string>();
+        private readonly AutoloaderPerformanceDataContainer m_oAutoloaderPerformanceDataContainer = new AutoloaderPerformanceDataContainer();
+        private readonly FileStructList alFiles = new FileStructList();
+        private readonly bool m_bRunFromBaseCamp;
+        private AutoloaderStatusThreadHelper m_oALThreadHelper;
+        private string m_sCacheLock = string.Empty;
+        private string m_sAutoloaderErrorMessage;
+
+        private readonly string RootDirectory;
+        private readonly string TempDirectory;
+        private readonly string BraberenBasePath = @"\Braberen";
+        private readonly bool IsSilentMode;
+        private readonly bool RunningFromService;
+        private string UpdateServer;
+        private string ConfiguratorPath;
+        private Guid ConfiguratorID;
+        private int ConfiguratorVersion;
+        private int PKVersion;
+        private Guid UserID;
+
+        /// <summary>
+        /// Arguments as BaseCamp's service passes them: user name, password, "BC" (a BaseCamp
+        /// that takes the BaseCamp parameter) or "Me", "1", then optionally
+        /// "skipuserinteractionui", "terminalserver", "--scheduledtask".
+        /// </summary>
+        public Autoloader(string rootDirectory, string[] args)
+        {
+            RootDirectory = rootDirectory;
+            TempDirectory = rootDirectory + @"\Temp";
+            RunningFromService = args.Length > 2;
+            m_bRunFromBaseCamp = args.Length > 2 && args[2] == "BC";
+            IsSilentMode = args.Contains("skipuserinteractionui");
+            oAutoloaderLib = new AutoloaderLib.AutoloaderLib(rootDirectory);
+            oAutoloaderLib.RunningFromService = RunningFromService;
+            if (args.Length > 1)
+            {
+                oAutoloaderLib.Username = args[0];
+                oAutoloaderLib.Password = args[1];
+            }
+        }
+
+        /// <summary>
+        /// Runs the update and returns the exit code BaseCamp's service reads
+        /// (AutoLoaderCheckExistingRegistryReturnCode).
+        /// </summary>
+        public int Run()
+        {
+            try
+            {
+                bool newConfigFile = false;
+                oAutoloaderLib.ParseConfigFile(RootDirectory, ref newConfigFile);
+            }
+            catch (Exception ex)
+            {
+                oAutoloaderLib.PostMessageToLogFile("Cannot read the configuration: " + ex.Message, "Autoloader.Run");
+                return (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred;
+            }
+            UpdateServer = oAutoloaderLib.PickBestServerForPK(null);
+            ConfiguratorID = new Guid(AutoloaderLib.AutoloaderLib.CONFIGURATOR_ID);
+
+            // Too little disk space is a warning in the log: the update goes on.
+            string diskSpace = string.Empty;
+            oAutoloaderLib.IsEnoughDiskSpace(oAutoloaderLib.GetMachineInformation(), ref diskSpace);
+
+            if (!oAutoloaderLib.IsSessionIdValid())
+                return (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred;
+            UserID = new Guid(oAutoloaderLib.User_ID);
+            try
+            {
+                oAutoloaderLib.MachineID = oAutoloaderLib.GetMID().ToString();
+            }
+            catch (Exception ex)
+            {
+                oAutoloaderLib.PostMessageToLogFile("Cannot read the machine id from the local database (" + oAutoloaderLib.DataProviderType + " " + oAutoloaderLib.DatabaseLocation + "): " + ex.Message, "Autoloader.Run", true);
+                return (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred;
+            }
+
+            int exitCode = (int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded;
+            string errorMessages = string.Empty;
+            AutoloaderLib.AutoloaderLib.AutoloaderSectionsThatCanFail failedSections = AutoloaderLib.AutoloaderLib.AutoloaderSectionsThatCanFail.None;
+            if (!oAutoloaderLib.SetupManifestFiles(false, false, ref exitCode, ref errorMessages, ref failedSections))
+                return exitCode;
+
+            XmlDocument manifest = new XmlDocument();
+            manifest.Load(Path.Combine(RootDirectory, "AutoloaderManifest.xml"));
+            if (oAutoloaderLib.CheckManifestNode(AutoloaderLib.Shared.NodeTypes.AutoloaderUpdates))
+                return (int)AutoLoaderCheckExistingRegistryReturnCode.AutoloaderUpdateNeeded;
+            XmlElement files = (XmlElement)manifest.SelectSingleNode("/AutoloaderManifest/Files");
+            alFiles.DownloadType = files != null && files.GetAttribute("zipped") == bool.TrueString ? DownloadType.ChunkedNZipped : DownloadType.None;
+            foreach (XmlElement file in manifest.SelectNodes("/AutoloaderManifest/Files/File[@status='open']"))
+                alFiles.Add(new FileStruct
+                {
+                    FileName = file.GetAttribute("name"),
+                    BasePath = file.GetAttribute("basepath"),
+                    FileSize = int.Parse(file.GetAttribute("filesize")),
+                    FileChunk = int.Parse(file.GetAttribute("filechunk")),
+                    Version = file.GetAttribute("version"),
+                    ZipType = (ZipTypes)int.Parse(file.GetAttribute("zip"))
+                });
+            if (alFiles.Count == 0)
+                return (int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded;
+
+            AutoloaderStatus status = new AutoloaderStatus(oAutoloaderLib.BrandingConfiguration, RootDirectory + @"\Images");
+            m_oALThreadHelper = new AutoloaderStatusThreadHelper(status);
+            if (!IsSilentMode)
+                status.Show();
+            bool updated = GetApplicationFiles(m_oALThreadHelper, true);
+            status.Close();
+            return (int)(updated ? AutoLoaderCheckExistingRegistryReturnCode.Success : AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred);
+        }
+
+        /// <summary>Runs a delegate of the status window on its thread; its result, or null without a window.</summary>
+        private object RunDelegateOnThreadedUI(AutoloaderStatus threadedUI, Delegate method, params object[] args)
+        {
+            if (threadedUI == null || method == null)
+                return null;
+            return threadedUI.InvokeRequired ? threadedUI.Invoke(method, args) : method.DynamicInvoke(args);
+        }
+
+        private void InitializeProgressBar(int totalChunks, int step, bool startTimer, AutoloaderStatusThreadHelper threadHelper)
+        {
+            m_oDownloadInfo.Initialize(totalChunks, 0, 0, m_oDownloadInfo.CurrentAvgTransferRate);
+            RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetupSetupProgressBar, 0, totalChunks, step);
+            if (startTimer)
+                m_oDownloadInfo.StartTimer();
+        }
+
+        /// <summary>Logs the cache validation errors, and records them for the server where a list is given.</summary>
+        private void LogCacheValidationErrors(List<string> errors, BrandVersion brand, AutoloaderServerSideUpdateRecordList records)
+        {
+            foreach (string error in errors)
+            {
+                oAutoloaderLib.PostMessageToLogFile(error, "Autoloader.CacheValidationError");
+                if (records != null)
+                {
+                    AutoloaderServerSideUpdateRecord record = records.GetUpdateRecord(Convert.ToInt32(AutoloaderLib.AutoloaderLib.UpdateTypes.CacheValidation));
+                    if (brand != null)
+                        record.RecordBrandProcessed(brand.BrandName);
+                    records.RecordUpdateError(record, error);
+                }
+            }
+        }
+
+        private bool GetFileChunked(AutoloaderStatusThreadHelper threadHelper, ref FileStream fileStream, string fileName)
+        {
+            return oAutoloaderLib.GetFileChunked(ref fileStream, fileName);
+        }
+
+        /// <summary>Downloads a file whole into the temp folder.</summary>
+        private bool GetSingleFile(AutoloaderStatusThreadHelper threadHelper, string fileName, string basePath)
+        {
+            Directory.CreateDirectory(Path.GetDirectoryName(TempDirectory + fileName));
+            FileStream fileStream = new FileStream(TempDirectory + fileName, FileMode.Create);
+            try
+            {
+                return GetFileChunked(threadHelper, ref fileStream, basePath + fileName);
+            }
+            finally
+            {
+                fileStream.Close();
+            }
+        }
+
+        /// <summary>Downloads a file chunk by chunk into the temp folder, each chunk compressed as zipType says where nZipped.</summary>
+        private bool GetSingleCompressedFile(AutoloaderStatusThreadHelper threadHelper, FileStruct file, string basePath, string fileName2, ZipTypes zipType, bool nZipped, bool getFromAllSources)
+        {
+            Directory.CreateDirectory(Path.GetDirectoryName(TempDirectory + file.FileName));
+            InitializeProgressBar(file.FileChunk, 1, true, threadHelper);
+            using (FileStream target = new FileStream(TempDirectory + file.FileName, FileMode.Create))
+            {
+                for (int chunk = 1; chunk <= file.FileChunk; chunk++)
+                {
+                    byte[] data = null;
+                    int fileZipType = (int)zipType;
+                    bool fileInCache = false;
+                    DownloadSources source;
+                    AutoloaderReturnCode rc = AutoloaderReturnCode.Success;
+                    if (!oAutoloaderLib.GetChunkedNCompressed(ref data, basePath + file.FileName, chunk, fileName2, ref fileZipType, oAutoloaderLib.DataCacheEnabled,
+                            ref fileInCache, out source, ref rc, false, getFromAllSources) || data == null)
+                        return false;
+                    if (nZipped)
+                        data = (ZipTypes)fileZipType == ZipTypes.GZip ? GZipStream.UncompressBuffer(data) : ZlibStream.UncompressBuffer(data);
+                    target.Write(data, 0, data.Length);
+                    m_oDownloadInfo.StopTimer(data.Length / 1024d);
+                    m_oDownloadInfo.AddToTotalFilesKB(fileInCache, data.Length / 1024d);
+                    RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDUpdateProgressBar);
+                }
+            }
+            return true;
+        }
+
+        /// <summary>Unzips the downloaded PK zip files of each brand into its PK folder.</summary>
+        private bool UnzipPKFiles(AutoloaderStatusThreadHelper threadHelper, FileStructList pkFileList, BrandVersionList brandVersions, BrandVersionList missingBrands,
+            bool patchFiles, List<int> brandsToSkip, int pkVersion, List<int> brandsProcessedByManualFiles)
+        {
+            try
+            {
+                foreach (BrandVersion brand in oAutoloaderLib.GetAccessibleBrandVersions(brandVersions, missingBrands != null, BrandVersionList.GetBrandIDs(missingBrands)))
+                {
+                    if (brandsToSkip != null && brandsToSkip.Contains(brand.BrandID))
+                        continue;
+                    FileStructList files = patchFiles ? brand.PkPatchFiles : brand.PkFiles;
+                    string destination = RootDirectory + "\\" + ConfiguratorPath + "\\pk" + pkVersion + (patchFiles ? ".patch" : string.Empty) + "\\" + brand.BrandName;
+                    foreach (FileStruct file in files ?? new FileStructList())
+                        if (File.Exists(TempDirectory + file.FileName))
+                            AutoloaderLib.AutoloaderLib.UnzipFiles(TempDirectory + file.FileName, destination);
+                }
+                return true;
+            }
+            catch (Exception ex)
+            {
+                oAutoloaderLib.PostMessageToLogFile("Unzipping the PK files failed: " + ex.Message, "Autoloader.UnzipPKFiles", true);
+                return false;
+            }
+        }
+
+        /// <summary>
+        /// Gets the PK manifests of each brand (full, patch, unzipped, manual) and adds the brand's
+        /// files to pkFiles.
+        /// </summary>
+        private void ProcessBrandManifests(Guid configuratorID, int configuratorVersion, int pkVersion, FileStructList pkFiles, BrandVersionList brandVersions)
+        {
+            pkFiles.Version = pkVersion;
+            foreach (BrandVersion brand in brandVersions)
+            {
+                string manifest = string.Empty, patch, unzipped, manual, manualPatch;
+                oAutoloaderLib.GetZippedPKManifest(ref manifest, configuratorVersion, pkVersion, brand.BrandName, out patch, out unzipped,
+                    BraberenBasePath + "\\" + ConfiguratorPath + "\\pk" + pkVersion, out manual, out manualPatch);
+                brand.PkFiles = ReadPKManifest(manifest, pkVersion);
+                brand.PkPatchFiles = ReadPKManifest(patch, pkVersion);
+                brand.PkUnzippedFiles = ReadPKManifest(unzipped, pkVersion);
+                brand.PkManualFiles = ReadPKManifest(manual, pkVersion);
+                brand.PkManualPatchFiles = ReadPKManifest(manualPatch, pkVersion);
+                pkFiles.AddRange(brand.PkFiles);
+            }
+        }
+
+        /// <summary>The file elements of a PK manifest.</summary>
+        private static FileStructList ReadPKManifest(string manifest, int pkVersion)
+        {
+            FileStructList files = new FileStructList { Version = pkVersion };
+            if (string.IsNullOrEmpty(manifest))
+                return files;
+            XmlDocument document = new XmlDocument();
+            document.LoadXml(manifest);
+            foreach (XmlElement file in document.DocumentElement.SelectNodes("file"))
+                files.Add(new FileStruct
+                {
+                    FileName = file.GetAttribute("name"),
+                    FileSize = file.HasAttribute("filesize") ? int.Parse(file.GetAttribute("filesize")) : 0,
+                    FileChunk = file.HasAttribute("filechunk") ? int.Parse(file.GetAttribute("filechunk")) : 1,
+                    Version = pkVersion.ToString()
+                });
+            return files;
+        }
+
+        /// <summary>Writes a manifest of files to download (status open) into the root folder.</summary>
+        private void SaveSecondaryManifest(string manifestName, FileStructList files)
+        {
+            XmlDocument manifest = new XmlDocument();
+            XmlElement root = (XmlElement)manifest.AppendChild(manifest.CreateElement("PKManifest"));
+            foreach (FileStruct file in files)
+            {
+                XmlElement element = (XmlElement)root.AppendChild(manifest.CreateElement("File"));
+                element.SetAttribute("name", file.FileName);
+                element.SetAttribute("status", "open");
+            }
+            manifest.Save(Path.Combine(RootDirectory, manifestName));
+        }
+
+        /// <summary>Closes the entry of a downloaded file in the PK manifest.</summary>
+        private void UpdatePKManifest(string finishedFile, string manifestFile)
+        {
+            XmlDocument manifest = new XmlDocument();
+            manifest.Load(manifestFile);
+            foreach (XmlElement file in manifest.SelectNodes("/PKManifest/File"))
+                if (file.GetAttribute("name") == finishedFile)
+                    file.SetAttribute("status", "closed");
+            manifest.Save(manifestFile);
+        }
+
+        /// <summary>The server's record of a PK version (AutoloaderLib.GetConfiguratorVersionID).</summary>
+        private bool GetPKVersionInformation(Guid configuratorID, int configuratorVersion, int pkVersion, ref Guid versionID, ref string clientVersion,
+            ref int manifestVersion, ref int requiresConfigUpdate, ref int percentage, ref int parentLevel, ref DateTime sourceCreatedDate)
+        {
+            PKDLLInfoList pkDLLInfoList = new PKDLLInfoList();
+            PKDependencyList pkDependencyList = new PKDependencyList();
+            string resultsInfo = string.Empty;
+            return oAutoloaderLib.GetConfiguratorVersionID(ref versionID, ref clientVersion, configuratorID, configuratorVersion, pkVersion, ref manifestVersion,
+                ref requiresConfigUpdate, ref percentage, ref pkDLLInfoList, ref resultsInfo, ref parentLevel, ref pkDependencyList, ref sourceCreatedDate);
+        }
+    }
+}

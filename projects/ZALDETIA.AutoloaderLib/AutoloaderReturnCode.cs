@@ -1,0 +1,50 @@
+using System.Xml.Serialization;
+
+namespace ZALDETIA.Autoloader
+{
+    /// <summary>
+    /// Outcome of an Autoloader data-access call (DataAccessManager, AutoloaderCacheDataAccess). The
+    /// names that the parts read in other spellings stand for the same value.
+    /// </summary>
+    public enum AutoloaderReturnCode
+    {
+        Success,
+        Failed,
+        Canceled,
+        Unknown,
+        SystemError,
+        ServerUpdating,
+        AutoloaderDisabled,
+        AutoloaderWindowsServiceError,
+        UnableToGetDataFromRemoteServer,
+        WebServerDownloadNotAllowed,
+        AccessingFileDuringUpdate,
+        CacheNotFound,
+        CacheDataBad,
+        CacheDataCorrupted,
+        Autoloader_Success_Updates_Avail,
+        // The other spellings stay out of the SOAP messages, which carry each value by one name.
+        [XmlIgnore] SUCCESS = Success,
+        [XmlIgnore] AUTOLOADER_SUCCESSFUL = Success,
+        [XmlIgnore] GENERAL_FAILURE = Failed
+    }
+
+    /// <summary>
+    /// State of a folder or file of the local Autoloader cache, as AutoloaderCacheDataAccess finds it.
+    /// </summary>
+    public enum AutoloaderCacheCode
+    {
+        VALID,
+        INVALID,
+        DOES_NOT_EXIST,
+        WRITE_LOCK_EXISTS,
+        REGENERATE,
+        Valid = VALID,
+        valid = VALID,
+        Success = VALID,
+        CacheDataValid = VALID,
+        CacheDataExists = WRITE_LOCK_EXISTS,
+        CacheDataExpired = INVALID,
+        CacheDataNotOnLocal = DOES_NOT_EXIST
+    }
+}
