@@ -1033,13 +1033,13 @@ namespace ZALDETIA.Controls.RenderControl.Primes
 
                 PerpendicularYIntercept = AtPoint.Y - PerpendicularSlope * AtPoint.X;
 
-                // The perpendicular runs across the full float range of x, so it crosses the line
-                // wherever the line's foot lies. The intersection result It is not checked, so the
-                // foot point from DoTheyIntersect is used as given.
-                float PerpendX1 = float.MinValue;
-                float PerpendY1 = PerpendicularSlope * PerpendX1 + PerpendicularYIntercept;
-                PerpendX2 = float.MaxValue;
-                PerpendY2 = PerpendicularSlope * PerpendX2 + PerpendicularYIntercept;
+                // The perpendicular is a short line through AtPoint (vertical when the line is
+                // horizontal); DoTheyIntersect gives the crossing of the two lines extended, so the
+                // result It is not checked and the foot point is used as given.
+                float PerpendX1 = IsHorizontal ? AtPoint.X : AtPoint.X - 1;
+                float PerpendY1 = IsHorizontal ? AtPoint.Y - 1 : PerpendicularSlope * PerpendX1 + PerpendicularYIntercept;
+                PerpendX2 = IsHorizontal ? AtPoint.X : AtPoint.X + 1;
+                PerpendY2 = IsHorizontal ? AtPoint.Y + 1 : PerpendicularSlope * PerpendX2 + PerpendicularYIntercept;
 
                 DL2 = new DrawLine(PerpendX1, PerpendY1, PerpendX2, PerpendY2, DL.LineWidth, DL.LineColor, DL.LineStyle);
                 It = PrimeHelper.DoTheyIntersect(DL, DL2, ref OutIntersectPt_AB, ref OutIntersectPt_A2B2);

@@ -1,0 +1,78 @@
+using System;
+using System.Drawing;
+
+namespace ZALDETIA.Controls.RenderControl.Primes
+{
+    /// <summary>
+    /// An arc of a circle, running counter-clockwise from StartAngle to EndAngle (degrees from
+    /// the +x axis). (X1,Y1) is its start point and (X2,Y2) its end point.
+    /// </summary>
+    public class DrawArc : IDrawItems
+    {
+        public float CenterX;
+        public float CenterY;
+        public float Radius;
+        public float StartAngleRaw;
+        public float EndAngleRaw;
+        public float LineWidth;
+        public Color LineColor;
+        public int LineStyle;
+        /// <summary>-1 marks a negative (cut-out) arc.</summary>
+        public int Group;
+        /// <summary>The bounding rectangle, set by whoever calculates it.</summary>
+        public RectangleF RectF;
+
+        public DrawArc(float CenterX, float CenterY, float Radius, float StartAngle, float EndAngle, float LineWidth, Color LineColor, int LineStyle = 0)
+        {
+            this.CenterX = CenterX;
+            this.CenterY = CenterY;
+            this.Radius = Radius;
+            this.StartAngleRaw = StartAngle;
+            this.EndAngleRaw = EndAngle;
+            this.LineWidth = LineWidth;
+            this.LineColor = LineColor;
+            this.LineStyle = LineStyle;
+        }
+
+        public float StartAngle
+        {
+            get { return (float)PrimeHelper.GetAbsoluteAngleInDegrees(StartAngleRaw); }
+        }
+
+        public float EndAngle
+        {
+            get { return (float)PrimeHelper.GetAbsoluteAngleInDegrees(EndAngleRaw); }
+        }
+
+        /// <summary>
+        /// The angle swept from start to end, in (0, 360].
+        /// </summary>
+        public float SweepAngle
+        {
+            get
+            {
+                float sweep = (float)PrimeHelper.GetAbsoluteAngleInDegrees(EndAngleRaw - StartAngleRaw);
+                return sweep == 0 && EndAngleRaw != StartAngleRaw ? 360 : sweep;
+            }
+        }
+
+        public float X1 { get { return CenterX + Radius * (float)Math.Cos(StartAngleRaw * Math.PI / 180); } }
+        public float Y1 { get { return CenterY + Radius * (float)Math.Sin(StartAngleRaw * Math.PI / 180); } }
+        public float X2 { get { return CenterX + Radius * (float)Math.Cos(EndAngleRaw * Math.PI / 180); } }
+        public float Y2 { get { return CenterY + Radius * (float)Math.Sin(EndAngleRaw * Math.PI / 180); } }
+
+        public RectangleF GetThisPrimeBounds()
+        {
+            return new PrimeHelper().GetArcBounds(this);
+        }
+
+        /// <summary>
+        /// 0 when the other arc has the same end points in the same order, 1 when reversed, -1
+        /// when they differ (within 0.0001).
+        /// </summary>
+        public int ComparePointsTo(DrawArc Other)
+        {
+            return PrimeHelper.CompareEnds(X1, Y1, X2, Y2, Other.X1, Other.Y1, Other.X2, Other.Y2);
+        }
+    }
+}

@@ -1,0 +1,34 @@
+using System.Drawing;
+
+namespace ZALDETIA.Controls.RenderControl.Primes
+{
+    /// <summary>
+    /// A rectangle with its corner at (X1,Y1).
+    /// </summary>
+    public class DrawRectangle : IDrawItems
+    {
+        public float X1;
+        public float Y1;
+        public float Width;
+        public float Height;
+        public float LineWidth;
+        public Color LineColor;
+        public int LineStyle;
+
+        public DrawRectangle(float X1, float Y1, float Width, float Height, float LineWidth, Color LineColor, int LineStyle = 0)
+        {
+            this.X1 = X1;
+            this.Y1 = Y1;
+            this.Width = Width;
+            this.Height = Height;
+            this.LineWidth = LineWidth;
+            this.LineColor = LineColor;
+            this.LineStyle = LineStyle;
+        }
+
+        public RectangleF GetThisPrimeBounds()
+        {
+            return new RectangleF(X1, Y1, Width, Height);
+        }
+    }
+}
