@@ -5,6 +5,7 @@ using System.Xml;
 using System.Xml.Serialization;
 
 using WeltaRia.WebCommon;
+using CommonLibrary = TormeVex;
 
 namespace TormeVex
 {

@@ -63,6 +63,7 @@ namespace MultiSite {
         private string m_sServerIP = "localhost";
         private string m_sClientID = "";
         private String m_sFENMEROConnectionString = "";
+        private string m_sBindTo = "";
 
         #region Constructors
         public RemotingClient() {
@@ -76,7 +77,7 @@ namespace MultiSite {
             m_sAppPath = InstallPath;
             LoadConfigs();
 
-            m_oConfig = new Configuration();
+            m_oConfig = new Configuration(m_sAppPath);
             InitRemoting();
         }
         ~RemotingClient() {
@@ -208,6 +209,8 @@ namespace MultiSite {
                                 m_sClientID = sValue; break;
                             case "wtsconnectionstring":
                                 m_sFENMEROConnectionString = sValue; break;
+                            case "bindto":
+                                m_sBindTo = sValue; break;
                             default:
                                 continue;
                         }
@@ -226,7 +229,11 @@ namespace MultiSite {
 
 
                 try {
-                    m_oChannel = new TcpChannel(m_iPort);
+                    System.Collections.IDictionary props = new System.Collections.Hashtable();
+                    props["port"] = m_iPort;
+                    if (m_sBindTo.Length > 0)
+                        props["bindTo"] = m_sBindTo;
+                    m_oChannel = new TcpChannel(props, null, null);
                     if (ChannelServices.GetChannel(m_oChannel.ChannelName) == null)
                         ChannelServices.RegisterChannel(m_oChannel, false);
                 } catch (Exception exc) {

@@ -29,13 +29,12 @@ namespace MultiSite {
     public delegate void UpdateMessageLogEventHandler(string Message);
     public delegate void RemotingCommEventHandler(CommArgs e);
     public delegate void RemotingClientRegistered(String ClientID);
-    public delegate void SerializationProgress(float Progress);
     public delegate void MessageReceived(CommArgs e);
     #endregion
 
     [Serializable]
     public class CommArgs {
-        public enum MessageTypeEnum { Ping, PlainText, SerializedSqlRecords };
+        public enum MessageTypeEnum { Ping, PlainText, SerializedSqlRecords, Event, EventData };
 
         private string m_sValue;
         private string m_sSenderID;

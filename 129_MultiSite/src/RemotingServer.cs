@@ -46,6 +46,7 @@ namespace MultiSite {
 
         private string m_sAppPath = "";
         private String m_sFENMEROConnectionString = "";
+        private string m_sBindTo = "";
 
         #region Constructors
         public RemotingServer() {
@@ -100,6 +101,8 @@ namespace MultiSite {
                                 m_iPort = Convert.ToInt32(sValue); break;
                             case "wtsconnectionstring":
                                 m_sFENMEROConnectionString = sValue; break;
+                            case "bindto":
+                                m_sBindTo = sValue; break;
                             default:
                                 continue;
                         }
@@ -117,6 +120,8 @@ namespace MultiSite {
 
             System.Collections.IDictionary props = new Hashtable();
             props["port"] = m_iPort;
+            if (m_sBindTo.Length > 0)
+                props["bindTo"] = m_sBindTo;
 
             try {
                 ChannelServices.RegisterChannel(new TcpChannel(props, null, provider2), false);
@@ -144,11 +149,10 @@ namespace MultiSite {
         }
 
         private void CommClientToServer_CommClientToServerEvent(CommArgs e) {
-            if (OnUpdateMessageLog != null) {
+            if (OnUpdateMessageLog != null)
                 OnUpdateMessageLog(e.Value);
-                if (OnMessageReceived != null)
-                    OnMessageReceived(e);
-            }
+            if (OnMessageReceived != null)
+                OnMessageReceived(e);
 
             //Relay message to other clients
             if (e.RelayTargets != null && e.RelayTargets.Length > 0) {

@@ -5,7 +5,7 @@ using System.Data.SqlClient;
 using System.IO;
 using System.Xml;
 using TormeVex;
-using CommArgs = ZALDETIA.RemotingObjects.CommArgs;
+using CommArgs = MultiSite.CommArgs;
 
 namespace MultiSite
 {
@@ -585,19 +585,19 @@ namespace MultiSite
 						switch (iSyncType)
 						{
 							case SyncType.Normal:
-								bResult = dth.SaveSerialization(sRecords, args.LockOption, out sTransferStmt, out sError);
+								bResult = dth.SaveSerialization(sRecords, args.LockOption, ref sTransferStmt, ref sError);
 								break;
 							case SyncType.SingleRecord:
-								bResult = dth.SaveSerialization(sRecords, args.LockOption, out sTransferStmt, out sError);
+								bResult = dth.SaveSerialization(sRecords, args.LockOption, ref sTransferStmt, ref sError);
 								break;
 							case SyncType.SingleField:
-								bResult = dth.SaveSerialization(sRecords, LockOptions.NoChange, out sTransferStmt, out sError);
+								bResult = dth.SaveSerialization(sRecords, LockOptions.NoChange, ref sTransferStmt, ref sError);
 								break;
 							case SyncType.DeleteSingleRecord:
-								bResult = dth.DeleteRecord(sRecords, out sTransferStmt, out sError);
+								bResult = dth.DeleteRecord(sRecords, ref sTransferStmt, ref sError);
 								break;
 							case SyncType.ExecuteSql:
-								bResult = dth.ExecuteSql(args.CustomSqlStatement, out sTransferStmt, out sError);
+								bResult = dth.ExecuteSql(args.CustomSqlStatement, ref sTransferStmt, ref sError);
 								break;
 						}
 

@@ -6,6 +6,7 @@ using System.Net.Sockets;
 using Microsoft.Win32;
 
 using RunShellCommand;
+using ZALDETIA.EvlaRa;
 using System.Globalization;
 
 namespace FileUtilities {

@@ -24,6 +24,21 @@ namespace WeltaRia.WebCommon
             return Read7BitEncodedInt();
         }
 
+        public string ReadOptimizedString()
+        {
+            return ReadString();
+        }
+
+        public decimal ReadOptimizedDecimal()
+        {
+            return ReadDecimal();
+        }
+
+        public DateTime ReadOptimizedDateTime()
+        {
+            return ReadDateTime();
+        }
+
         public Guid ReadOptimizedGuid()
         {
             return ReadByte() == 0 ? Guid.Empty : ReadGuid();
@@ -62,6 +77,60 @@ namespace WeltaRia.WebCommon
                 values.Add((T)item);
             }
             return values;
+        }
+
+        public Dictionary<TKey, TValue> ReadDictionary<TKey, TValue>()
+        {
+            return (Dictionary<TKey, TValue>)ReadItem(typeof(Dictionary<TKey, TValue>));
+        }
+
+        private object ReadItem(Type type)
+        {
+            if (type.IsGenericType && type.GetGenericTypeDefinition() == typeof(Dictionary<,>))
+            {
+                int count = ReadInt32();
+                if (count < 0)
+                    return null;
+                System.Collections.IDictionary dictionary = (System.Collections.IDictionary)Activator.CreateInstance(type);
+                Type[] types = type.GetGenericArguments();
+                for (int i = 0; i < count; i++)
+                {
+                    object key = ReadItem(types[0]);
+                    dictionary.Add(key, ReadItem(types[1]));
+                }
+                return dictionary;
+            }
+            if (type == typeof(int))
+                return ReadInt32();
+            if (type == typeof(Guid))
+                return ReadGuid();
+            return ReadString();
+        }
+
+        /// <summary>Reads what SerializationWriter.WriteObject wrote, as the same type.</summary>
+        public object ReadObject()
+        {
+            switch (ReadByte())
+            {
+                case 0:
+                    return null;
+                case 1:
+                    return ReadSingle();
+                case 2:
+                    return ReadDouble();
+                case 3:
+                    return ReadInt32();
+                case 4:
+                    return ReadString();
+                default:
+                    throw new InvalidDataException("Unknown object type in the binary data.");
+            }
+        }
+
+        public byte[] ReadByteArray()
+        {
+            int count = ReadInt32();
+            return count < 0 ? null : ReadBytes(count);
         }
 
         public static string GetVersionMismatchMessage()

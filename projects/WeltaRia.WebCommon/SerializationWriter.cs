@@ -26,6 +26,21 @@ namespace WeltaRia.WebCommon
             Write7BitEncodedInt(value);
         }
 
+        public void WriteOptimized(string value)
+        {
+            Write(value);
+        }
+
+        public void WriteOptimized(decimal value)
+        {
+            Write(value);
+        }
+
+        public void WriteOptimized(DateTime value)
+        {
+            Write(value);
+        }
+
         public void WriteOptimized(Guid value)
         {
             if (value == Guid.Empty)
@@ -74,6 +89,85 @@ namespace WeltaRia.WebCommon
                 else
                     Write((string)item);
             }
+        }
+
+        /// <summary>
+        /// A dictionary is written as its count (-1 for null) and each key and value; a value may
+        /// itself be a dictionary.
+        /// </summary>
+        public void Write<TKey, TValue>(Dictionary<TKey, TValue> values)
+        {
+            WriteItem(values, typeof(Dictionary<TKey, TValue>));
+        }
+
+        private void WriteItem(object item, Type type)
+        {
+            if (type.IsGenericType && type.GetGenericTypeDefinition() == typeof(Dictionary<,>))
+            {
+                if (item == null)
+                {
+                    Write(-1);
+                    return;
+                }
+                System.Collections.IDictionary dictionary = (System.Collections.IDictionary)item;
+                Type[] types = type.GetGenericArguments();
+                Write(dictionary.Count);
+                foreach (System.Collections.DictionaryEntry entry in dictionary)
+                {
+                    WriteItem(entry.Key, types[0]);
+                    WriteItem(entry.Value, types[1]);
+                }
+            }
+            else if (type == typeof(int))
+                Write((int)item);
+            else if (type == typeof(Guid))
+                Write((Guid)item);
+            else
+                Write((string)item);
+        }
+
+        /// <summary>
+        /// A boxed value with a type byte before it, so ReadObject gives back the same type:
+        /// 0 null, 1 float, 2 double, 3 int, 4 string.
+        /// </summary>
+        public void WriteObject(object value)
+        {
+            if (value == null)
+                Write((byte)0);
+            else if (value is float)
+            {
+                Write((byte)1);
+                Write((float)value);
+            }
+            else if (value is double)
+            {
+                Write((byte)2);
+                Write((double)value);
+            }
+            else if (value is int)
+            {
+                Write((byte)3);
+                Write((int)value);
+            }
+            else if (value is string)
+            {
+                Write((byte)4);
+                Write((string)value);
+            }
+            else
+                throw new NotSupportedException("WriteObject cannot write a " + value.GetType().Name + ".");
+        }
+
+        /// <summary>A byte array as its length (-1 for null) and bytes.</summary>
+        public void WriteTypedArray(byte[] values)
+        {
+            if (values == null)
+            {
+                Write(-1);
+                return;
+            }
+            Write(values.Length);
+            Write(values);
         }
 
         /// <summary>

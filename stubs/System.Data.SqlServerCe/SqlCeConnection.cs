@@ -8,22 +8,70 @@ using System.IO;
 
 namespace System.Data.SqlServerCe
 {
-    public sealed class SqlCeConnection : IDisposable
+    public sealed class SqlCeConnection : DbConnection
     {
-        internal readonly SQLiteConnection Inner;
+        internal SQLiteConnection Inner;
+        private string connectionString;
 
         public SqlCeConnection(string connectionString)
         {
-            var given = new DbConnectionStringBuilder { ConnectionString = connectionString };
-            // A Windows path (folder\file.sdf) names the same file here.
-            string file = ((string)given["Data Source"]).Replace('\\', Path.DirectorySeparatorChar);
-            // As SQL Server Compact, a missing database file is an error, not a new empty database.
-            Inner = new SQLiteConnection(new SQLiteConnectionStringBuilder { DataSource = file, FailIfMissing = true }.ConnectionString);
+            ConnectionString = connectionString;
         }
 
-        public void Dispose()
+        public override string ConnectionString
         {
-            Inner.Dispose();
+            get { return connectionString; }
+            set
+            {
+                var given = new DbConnectionStringBuilder { ConnectionString = value };
+                // A Windows path (folder\file.sdf) names the same file here.
+                string file = ((string)given["Data Source"]).Replace('\\', Path.DirectorySeparatorChar);
+                // As SQL Server Compact, a missing database file is an error, not a new empty database;
+                // uniqueidentifier values are kept as text, so they compare with quoted Guid literals.
+                Inner?.Dispose();
+                Inner = new SQLiteConnection(new SQLiteConnectionStringBuilder { DataSource = file, FailIfMissing = true, BinaryGUID = false }.ConnectionString);
+                connectionString = value;
+            }
+        }
+
+        public override string Database => Inner.Database;
+
+        public override string DataSource => Inner.DataSource;
+
+        public override string ServerVersion => Inner.ServerVersion;
+
+        public override ConnectionState State => Inner.State;
+
+        public override void Open()
+        {
+            Inner.Open();
+        }
+
+        public override void Close()
+        {
+            Inner.Close();
+        }
+
+        public override void ChangeDatabase(string databaseName)
+        {
+            Inner.ChangeDatabase(databaseName);
+        }
+
+        protected override DbTransaction BeginDbTransaction(IsolationLevel isolationLevel)
+        {
+            return Inner.BeginTransaction(isolationLevel);
+        }
+
+        protected override DbCommand CreateDbCommand()
+        {
+            return new SqlCeCommand(null, this);
+        }
+
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing)
+                Inner.Dispose();
+            base.Dispose(disposing);
         }
     }
 }

@@ -1,27 +1,27 @@
 // Stand-in for SQL Server Compact's SqlCeDataAdapter (not served by any registry): only the members
-// that the tree's callers use; the query runs on the connection's local database file through SQLite.
-using System.Data.SQLite;
+// that the tree's callers use. Fill and Update are DbDataAdapter's own, over SqlCeCommand; the
+// RowUpdating event lets a SqlCeCommandBuilder supply the update commands.
+using System.Data.Common;
 
 namespace System.Data.SqlServerCe
 {
-    public sealed class SqlCeDataAdapter : IDisposable
+    public sealed class SqlCeDataAdapter : DbDataAdapter
     {
-        private readonly SQLiteDataAdapter inner;
+        internal event EventHandler<RowUpdatingEventArgs> RowUpdating;
+
+        public SqlCeDataAdapter(SqlCeCommand selectCommand)
+        {
+            SelectCommand = selectCommand;
+        }
 
         public SqlCeDataAdapter(string selectCommandText, SqlCeConnection selectConnection)
+            : this(new SqlCeCommand(selectCommandText, selectConnection))
         {
-            inner = new SQLiteDataAdapter(selectCommandText, selectConnection.Inner);
         }
 
-        // Opens and closes the connection itself when it is closed; returns the number of rows added.
-        public int Fill(DataTable dataTable)
+        protected override void OnRowUpdating(RowUpdatingEventArgs value)
         {
-            return inner.Fill(dataTable);
-        }
-
-        public void Dispose()
-        {
-            inner.Dispose();
+            RowUpdating?.Invoke(this, value);
         }
     }
 }

@@ -6,7 +6,6 @@ using System.IO;
 
 using WeltaRia.WebCommon;
 
-using TormeVex.Base;
 
 namespace TormeVex.Brands
 {

@@ -1596,7 +1596,7 @@ namespace DataManager.DataAccess
 		/// <returns></returns>
 		public DataSet GetProductGroupsZip()
 		{
-			DataSetObj o = null;
+			DataSetObj o = m_pDbConnect.GetProductGroupsZip(EnCryptConnectionString(), m_sUserName);
 			return m_pZipManager.DecompressDataSet(o);
 		}
 
@@ -1607,7 +1607,7 @@ namespace DataManager.DataAccess
 		/// <returns></returns>
 		public DataSet GetClientsForProductGroupZip(int id)
 		{
-			DataSetObj o = null;
+			DataSetObj o = m_pDbConnect.GetClientsForProductGroupZip(EnCryptConnectionString(), m_sUserName, id);
 			return m_pZipManager.DecompressDataSet(o);
 		}
 

@@ -59,7 +59,7 @@ namespace FENMERO.ParadigmSqlRetry.SqlServer
             // Yields RetryCount delays from a 1 second median with decorrelated jitter; with
             // failFast the first delay is zero. With RetryCount 8 there are up to 8 retries, 9
             // attempts in all.
-            var delay = Backoff.DecorrelatedJitterBackoffV2(TimeSpan.FromSeconds(1), _policyConfiguration.RetryCount, failFast: failFast)
+            var delay = Backoff.DecorrelatedJitterBackoffV2(TimeSpan.FromSeconds(1), _policyConfiguration.RetryCount, fastFirst: failFast)
                 .Select(s => TimeSpan.FromTicks(Math.Min(s.Ticks, maxDelay.Ticks)));
 
             // Create the policy that would open the circuit if a prior call
@@ -100,7 +100,7 @@ namespace FENMERO.ParadigmSqlRetry.SqlServer
             var maxDelay = TimeSpan.FromSeconds(15);
 
             // Same schedule as the synchronous policy so both paths retry alike.
-            var delay = Backoff.DecorrelatedJitterBackoffV2(TimeSpan.FromSeconds(1), _policyConfiguration.RetryCount, failFast: failFast)
+            var delay = Backoff.DecorrelatedJitterBackoffV2(TimeSpan.FromSeconds(1), _policyConfiguration.RetryCount, fastFirst: failFast)
                 .Select(s => TimeSpan.FromTicks(Math.Min(s.Ticks, maxDelay.Ticks)));
 
             // build chaos policy instance for testing retry

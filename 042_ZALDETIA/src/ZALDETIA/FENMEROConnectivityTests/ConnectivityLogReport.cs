@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using ReportPrinting;
-using ZALDETIA.FENMEROConnectivityTests.FENMEROConnectivityTestsResources;
 using System.Drawing;
 
 

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data.OleDb;
 using System.IO;
 using System.Reflection;
-using ZALDETIA.FENMEROConnectivityTests.FENMEROConnectivityTestsResources;
 
 namespace ZALDETIA.FENMEROConnectivityTests
 {
@@ -25,7 +24,7 @@ namespace ZALDETIA.FENMEROConnectivityTests
 
             var excelPath = "";
             string location = Assembly.GetExecutingAssembly().Location;
-            excelPath = location.Substring(0, location.LastIndexOf(@"\")) + @"\FENMEROConnectivityResolutions.xls";
+            excelPath = Path.Combine(Path.GetDirectoryName(location), "FENMEROConnectivityResolutions.xls");
 
             if (File.Exists(excelPath))
             {
@@ -69,13 +68,13 @@ namespace ZALDETIA.FENMEROConnectivityTests
                 catch (Exception ex)
                 {
                     // Report the real error message as a resolution entry.
-                    resolutions.Add(string.Format(ZALDETIA.FENMEROConnectivityTests.FENMEROConnectivityTestsResources.Strings.FENMEROConnectivityResolutionsError, Environment.NewLine, errorCode.ToString(), excelPath, ex.Message));
+                    resolutions.Add(string.Format(FENMEROConnectivityTestsResources.Strings.FENMEROConnectivityResolutionsError, Environment.NewLine, errorCode.ToString(), excelPath, ex.Message));
                 }
             }
             else
             {
                 // A missing XLS is reported as an informational resolution entry.
-                resolutions.Add(string.Format(ZALDETIA.FENMEROConnectivityTests.FENMEROConnectivityTestsResources.Strings.FENMEROConnectivityResolutionFileNotExist, excelPath));
+                resolutions.Add(string.Format(FENMEROConnectivityTestsResources.Strings.FENMEROConnectivityResolutionFileNotExist, excelPath));
             }
 
             // The list is never empty when the file is missing or reading fails, because a message

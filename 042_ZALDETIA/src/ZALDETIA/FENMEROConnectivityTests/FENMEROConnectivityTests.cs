@@ -4,7 +4,6 @@ using System.IO;
 using System.Reflection;
 using System.Windows.Forms;
 using ZALDETIA.FENMEROConnectivityTests.Tests;
-using ZALDETIA.FENMEROConnectivityTests.FENMEROConnectivityTestsResources;
 
 namespace ZALDETIA.FENMEROConnectivityTests
 {
@@ -347,7 +346,7 @@ namespace ZALDETIA.FENMEROConnectivityTests
                     // Loads ApplicationConfiguration.dll from this assembly's folder and reads the
                     // property named configName. A missing dll, type or property, or a wrong type,
                     // ends in the catch with the value left as passed in.
-                    object oInstance = Assembly.LoadFile(sLocation.Substring(0, sLocation.LastIndexOf(@"\")) + @"\ApplicationConfiguration.dll").CreateInstance("ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration");
+                    object oInstance = Assembly.LoadFile(Path.Combine(Path.GetDirectoryName(sLocation), "ApplicationConfiguration.dll")).CreateInstance("ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration");
                     outConfigValue = (T)oInstance.GetType().GetProperty(configName).GetValue(oInstance, null);
 
                     //Configuration settings can never be changed, so we can cache them here to be reused.

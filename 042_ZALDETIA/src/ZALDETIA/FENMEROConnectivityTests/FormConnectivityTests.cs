@@ -106,7 +106,7 @@ namespace ZALDETIA.FENMEROConnectivityTests
         public string LogFile
         {
             // The resource label text takes the path as {0}.
-            set { m_sLogFile = value; this.lblLogFileLocation.Text = string.Format(ZALDETIA.FENMEROConnectivityTests.FENMEROConnectivityTestsResources.Strings.FormConnectivityTestsLogFileLocationLabel, m_sLogFile); }
+            set { m_sLogFile = value; this.lblLogFileLocation.Text = string.Format(FENMEROConnectivityTestsResources.Strings.FormConnectivityTestsLogFileLocationLabel, m_sLogFile); }
         }
 
         #endregion
@@ -178,12 +178,12 @@ namespace ZALDETIA.FENMEROConnectivityTests
                         var resolutions = FENMEROConnectivityResolutions.GetResolutions(connTest.ErrorCode);
                         if (resolutions.Count > 0)
                         {
-                            emailBody.AppendLine(string.Format(ZALDETIA.FENMEROConnectivityTests.FENMEROConnectivityTestsResources.Strings.FormConnectivityTestsEmailResolutionHeader, connTest.ErrorCode));
+                            emailBody.AppendLine(string.Format(FENMEROConnectivityTestsResources.Strings.FormConnectivityTestsEmailResolutionHeader, connTest.ErrorCode));
                             foreach (string resolution in resolutions)
                             {
                                 emailBody.AppendLine(resolution);
                             }
-                            emailBody.AppendLine(ZALDETIA.FENMEROConnectivityTests.FENMEROConnectivityTestsResources.Strings.FormConnectivityTestsEmailResolutionFooter);
+                            emailBody.AppendLine(FENMEROConnectivityTestsResources.Strings.FormConnectivityTestsEmailResolutionFooter);
                             emailBody.AppendLine("");
                         }
                     }
@@ -199,11 +199,11 @@ namespace ZALDETIA.FENMEROConnectivityTests
                 // name, {3} email, in this order.
                 string[] substitutions = { System.Environment.MachineName, emailBody.ToString(), m_sConnectivityTestCompanyName, m_sConnectivityTestCompanyEmail };
 
-                Process.Start(string.Format(ZALDETIA.FENMEROConnectivityTests.FENMEROConnectivityTestsResources.Strings.FormConnectivityTestsEmailClickShellLaunchCommand, substitutions));
+                Process.Start(string.Format(FENMEROConnectivityTestsResources.Strings.FormConnectivityTestsEmailClickShellLaunchCommand, substitutions));
             }
             catch (Exception ex)
             {
-                MessageBox.Show(ZALDETIA.FENMEROConnectivityTests.FENMEROConnectivityTestsResources.Strings.FormConnectivityTestsEmailClickError + Environment.NewLine + ex.Message, this.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                MessageBox.Show(FENMEROConnectivityTestsResources.Strings.FormConnectivityTestsEmailClickError + Environment.NewLine + ex.Message, this.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning);
             }
         }
 

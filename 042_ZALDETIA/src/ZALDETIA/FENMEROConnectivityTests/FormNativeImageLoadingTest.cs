@@ -7,7 +7,7 @@ using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using System.Xml.Linq;
-using FENMEROConnectivityTests.FENMEROConnectivityTestsResources;
+using FENMEROConnectivityTestsResources;
 
 namespace ZALDETIA.FENMEROConnectivityTests
 {

@@ -1,6 +1,5 @@
 using System;
 using System.Windows.Forms;
-using FENMEROConnectivityTests.FENMEROConnectivityTestsResources;
 
 namespace ZALDETIA.FENMEROConnectivityTests
 {

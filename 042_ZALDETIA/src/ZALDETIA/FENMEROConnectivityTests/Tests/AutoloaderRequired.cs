@@ -2,6 +2,7 @@ using System;
 using System.Reflection;
 using System.Text;
 using WeltaRia.WebCommon;
+using Encryption = WeltaRia.WebCommon.Encryption;
 
 namespace ZALDETIA.FENMEROConnectivityTests.Tests
 {
@@ -41,10 +42,9 @@ namespace ZALDETIA.FENMEROConnectivityTests.Tests
             string sResult;
 
             string sTestAssemblyPath = typeof(FENMEROConnectivityTests).Assembly.Location;
-            // Directory of the assembly, e.g. "C:\App\Tool.dll" gives "C:\App". With no backslash
-            // in the path LastIndexOf returns -1 and Substring throws. AutoloaderManager.dll is
+            // Directory of the assembly, e.g. "C:\App\Tool.dll" gives "C:\App". AutoloaderManager.dll is
             // loaded from this directory.
-            string appPath = sTestAssemblyPath.Substring(0, sTestAssemblyPath.LastIndexOf(@"\"));
+            string appPath = System.IO.Path.GetDirectoryName(sTestAssemblyPath);
 
             //Get config filesettings
             string sRemoteServer = string.Empty;
@@ -90,7 +90,7 @@ namespace ZALDETIA.FENMEROConnectivityTests.Tests
                 TestPerformed = "Call AutoloaderManager.dll's CheckForUpdates method to determine if Autoloader needs to be run";
 
                 //load the dll into the AppDomain
-                Type t = Assembly.LoadFile(appPath + "\\AutoloaderManager.dll").GetType("ZALDETIA.AutoloaderMgr.AutoloaderManager");
+                Type t = Assembly.LoadFile(System.IO.Path.Combine(appPath, "AutoloaderManager.dll")).GetType("ZALDETIA.AutoloaderMgr.AutoloaderManager");
 
                 // Arguments are bound by position and must match the order and types of
                 // CheckForUpdates exactly. The type is passed as the target, so no instance is
@@ -215,7 +215,7 @@ namespace ZALDETIA.FENMEROConnectivityTests.Tests
                 if (!ZALDETIA.Versioning.ApplicationVersioning.Initialized)
                 {
                     string sTestAssemblyPath = typeof(AutoloaderRequired).Assembly.Location;
-                    string appPath = sTestAssemblyPath.Substring(0, sTestAssemblyPath.LastIndexOf(@"\"));
+                    string appPath = System.IO.Path.GetDirectoryName(sTestAssemblyPath);
                     ZALDETIA.Versioning.ApplicationVersioning.InitializeLocalVersioning(appPath);
 
                     ZALDETIA.Versioning.VersioningInitializationInput input = new ZALDETIA.Versioning.VersioningInitializationInput();

@@ -1,5 +1,6 @@
 using System;
 using WeltaRia.WebCommon;
+using Encryption = WeltaRia.WebCommon.Encryption;
 
 namespace ZALDETIA.FENMEROConnectivityTests.Tests
 {
@@ -84,7 +85,7 @@ namespace ZALDETIA.FENMEROConnectivityTests.Tests
                     if (!ZALDETIA.Versioning.ApplicationVersioning.Initialized)
                     {
                         string sTestAssemblyPath = typeof(AutoloaderRequired).Assembly.Location;
-                        string appPath = sTestAssemblyPath.Substring(0, sTestAssemblyPath.LastIndexOf(@"\"));
+                        string appPath = System.IO.Path.GetDirectoryName(sTestAssemblyPath);
                         ZALDETIA.Versioning.ApplicationVersioning.InitializeLocalVersioning(appPath);
 
                         ZALDETIA.Versioning.VersioningInitializationInput input = new ZALDETIA.Versioning.VersioningInitializationInput();

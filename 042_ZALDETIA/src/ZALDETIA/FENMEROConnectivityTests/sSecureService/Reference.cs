@@ -1,6 +1,7 @@
 #pragma warning disable 1591
 
 namespace ZALDETIA.FENMEROConnectivityTests.sSecureService {
+    using WeltaRia.WebCommon;
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.7.2556.0")]
     public delegate void GetPromotionsDiscountOverridesForClientsCompletedEventHandler(object sender, GetPromotionsDiscountOverridesForClientsCompletedEventArgs e);
     
