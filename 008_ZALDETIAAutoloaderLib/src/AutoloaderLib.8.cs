@@ -759,7 +759,8 @@ namespace ZALDETIA.AutoloaderLib
             FileInfo cpFile = new FileInfo(RootDirectory + @"\" + machineID + ".donotcopy");
             if (!cpFile.Exists)
             {
-                cpFile.Create();
+                cpFile.Create().Close();
+                cpFile.Refresh();
             }
             // Hidden is added to the existing attributes rather than replacing them.
             cpFile.Attributes = cpFile.Attributes | FileAttributes.Hidden;

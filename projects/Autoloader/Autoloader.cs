@@ -99,38 +99,48 @@ namespace ZALDETIA.Autoloader
                 return (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred;
             }
 
-            int exitCode = (int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded;
-            string errorMessages = string.Empty;
-            AutoloaderLib.AutoloaderLib.AutoloaderSectionsThatCanFail failedSections = AutoloaderLib.AutoloaderLib.AutoloaderSectionsThatCanFail.None;
-            if (!oAutoloaderLib.SetupManifestFiles(false, false, ref exitCode, ref errorMessages, ref failedSections))
-                return exitCode;
+            // A failure after sign-in (a service call refused, a file that can't be written) ends the
+            // run as an error in the log, as an unreachable server does.
+            try
+            {
+                int exitCode = (int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded;
+                string errorMessages = string.Empty;
+                AutoloaderLib.AutoloaderLib.AutoloaderSectionsThatCanFail failedSections = AutoloaderLib.AutoloaderLib.AutoloaderSectionsThatCanFail.None;
+                if (!oAutoloaderLib.SetupManifestFiles(false, false, ref exitCode, ref errorMessages, ref failedSections))
+                    return exitCode;
 
-            XmlDocument manifest = new XmlDocument();
-            manifest.Load(Path.Combine(RootDirectory, "AutoloaderManifest.xml"));
-            if (oAutoloaderLib.CheckManifestNode(AutoloaderLib.Shared.NodeTypes.AutoloaderUpdates))
-                return (int)AutoLoaderCheckExistingRegistryReturnCode.AutoloaderUpdateNeeded;
-            XmlElement files = (XmlElement)manifest.SelectSingleNode("/AutoloaderManifest/Files");
-            alFiles.DownloadType = files != null && files.GetAttribute("zipped") == bool.TrueString ? DownloadType.ChunkedNZipped : DownloadType.None;
-            foreach (XmlElement file in manifest.SelectNodes("/AutoloaderManifest/Files/File[@status='open']"))
-                alFiles.Add(new FileStruct
-                {
-                    FileName = file.GetAttribute("name"),
-                    BasePath = file.GetAttribute("basepath"),
-                    FileSize = int.Parse(file.GetAttribute("filesize")),
-                    FileChunk = int.Parse(file.GetAttribute("filechunk")),
-                    Version = file.GetAttribute("version"),
-                    ZipType = (ZipTypes)int.Parse(file.GetAttribute("zip"))
-                });
-            if (alFiles.Count == 0)
-                return (int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded;
+                XmlDocument manifest = new XmlDocument();
+                manifest.Load(Path.Combine(RootDirectory, "AutoloaderManifest.xml"));
+                if (oAutoloaderLib.CheckManifestNode(AutoloaderLib.Shared.NodeTypes.AutoloaderUpdates))
+                    return (int)AutoLoaderCheckExistingRegistryReturnCode.AutoloaderUpdateNeeded;
+                XmlElement files = (XmlElement)manifest.SelectSingleNode("/AutoloaderManifest/Files");
+                alFiles.DownloadType = files != null && files.GetAttribute("zipped") == bool.TrueString ? DownloadType.ChunkedNZipped : DownloadType.None;
+                foreach (XmlElement file in manifest.SelectNodes("/AutoloaderManifest/Files/File[@status='open']"))
+                    alFiles.Add(new FileStruct
+                    {
+                        FileName = file.GetAttribute("name"),
+                        BasePath = file.GetAttribute("basepath"),
+                        FileSize = int.Parse(file.GetAttribute("filesize")),
+                        FileChunk = int.Parse(file.GetAttribute("filechunk")),
+                        Version = file.GetAttribute("version"),
+                        ZipType = (ZipTypes)int.Parse(file.GetAttribute("zip"))
+                    });
+                if (alFiles.Count == 0)
+                    return (int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded;
 
-            AutoloaderStatus status = new AutoloaderStatus(oAutoloaderLib.BrandingConfiguration, RootDirectory + @"\Images");
-            m_oALThreadHelper = new AutoloaderStatusThreadHelper(status);
-            if (!IsSilentMode)
-                status.Show();
-            bool updated = GetApplicationFiles(m_oALThreadHelper, true);
-            status.Close();
-            return (int)(updated ? AutoLoaderCheckExistingRegistryReturnCode.Success : AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred);
+                AutoloaderStatus status = new AutoloaderStatus(oAutoloaderLib.BrandingConfiguration, RootDirectory + @"\Images");
+                m_oALThreadHelper = new AutoloaderStatusThreadHelper(status);
+                if (!IsSilentMode)
+                    status.Show();
+                bool updated = GetApplicationFiles(m_oALThreadHelper, true);
+                status.Close();
+                return (int)(updated ? AutoLoaderCheckExistingRegistryReturnCode.Success : AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred);
+            }
+            catch (Exception ex)
+            {
+                oAutoloaderLib.PostMessageToLogFile("The update failed: " + ex.Message, "Autoloader.Run", true);
+                return (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred;
+            }
         }
 
         /// <summary>Runs a delegate of the status window on its thread; its result, or null without a window.</summary>

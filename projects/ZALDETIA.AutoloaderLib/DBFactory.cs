@@ -4,13 +4,14 @@ using System.Data.Common;
 using System.Data.OleDb;
 using System.Data.SQLite;
 using System.Data.SqlClient;
+using System.Data.SqlServerCe;
 using System.IO;
 
 namespace ZALDETIA.AutoloaderLib
 {
     /// <summary>
     /// Maps a DataProviderType to the ADO.NET provider objects of the local databases (Access,
-    /// SQLite, SQL Server). SQL Server Compact is not served here: its calls return null or false.
+    /// SQL Server Compact, SQLite, SQL Server).
     /// </summary>
     public static class DBFactory
     {
@@ -72,6 +73,7 @@ namespace ZALDETIA.AutoloaderLib
                     if (Type.GetType("Mono.Runtime") != null)
                         throw new NotSupportedException("Access databases (OLE DB) can't be opened on this runtime.");
                     return new OleDbConnection(connectionString);
+                case DataProviderType.SQLCE: return new SqlCeConnection(connectionString);
                 case DataProviderType.SQLite: return new SQLiteConnection(connectionString);
                 case DataProviderType.SQLServer: return new SqlConnection(connectionString);
                 default: return null;
@@ -83,6 +85,7 @@ namespace ZALDETIA.AutoloaderLib
             switch (providerType)
             {
                 case DataProviderType.OleDb: return new OleDbCommand();
+                case DataProviderType.SQLCE: return new SqlCeCommand();
                 case DataProviderType.SQLite: return new SQLiteCommand();
                 case DataProviderType.SQLServer: return new SqlCommand();
                 default: return null;
@@ -105,6 +108,7 @@ namespace ZALDETIA.AutoloaderLib
             switch (providerType)
             {
                 case DataProviderType.OleDb: return new OleDbParameter();
+                case DataProviderType.SQLCE: return new SqlCeParameter();
                 case DataProviderType.SQLite: return new SQLiteParameter();
                 case DataProviderType.SQLServer: return new SqlParameter();
                 default: return null;
@@ -127,6 +131,7 @@ namespace ZALDETIA.AutoloaderLib
             switch (providerType)
             {
                 case DataProviderType.OleDb: return new OleDbDataAdapter((OleDbCommand)selectCommand);
+                case DataProviderType.SQLCE: return new SqlCeDataAdapter((SqlCeCommand)selectCommand);
                 case DataProviderType.SQLite: return new SQLiteDataAdapter((SQLiteCommand)selectCommand);
                 case DataProviderType.SQLServer: return new SqlDataAdapter((SqlCommand)selectCommand);
                 default: return null;
@@ -144,6 +149,7 @@ namespace ZALDETIA.AutoloaderLib
             switch (providerType)
             {
                 case DataProviderType.OleDb: return new OleDbCommandBuilder((OleDbDataAdapter)dataAdapter) { QuotePrefix = "[", QuoteSuffix = "]" };
+                case DataProviderType.SQLCE: return new SqlCeCommandBuilder((SqlCeDataAdapter)dataAdapter) { QuotePrefix = "[", QuoteSuffix = "]" };
                 case DataProviderType.SQLite: return new SQLiteCommandBuilder((SQLiteDataAdapter)dataAdapter) { QuotePrefix = "[", QuoteSuffix = "]" };
                 case DataProviderType.SQLServer: return new SqlCommandBuilder((SqlDataAdapter)dataAdapter);
                 default: throw new NotSupportedException(providerType.ToString());
@@ -172,12 +178,18 @@ namespace ZALDETIA.AutoloaderLib
         }
 
         /// <summary>
-        /// Compacts a local database, giving it newPassword. SQLite runs VACUUM; the others have no
-        /// engine here and report it in message.
+        /// Compacts a local database, giving it newPassword. SQLite runs VACUUM, SQL Server Compact
+        /// its engine's Compact; the others have no engine here and report it in message.
         /// </summary>
         public static bool CompactDatabase(DataProviderType providerType, string path, string oldPassword, string newPassword, out string message)
         {
             message = string.Empty;
+            if (providerType == DataProviderType.SQLCE)
+            {
+                using (SqlCeEngine engine = new SqlCeEngine(GetConnectionString(providerType, path, oldPassword)))
+                    engine.Compact(string.IsNullOrEmpty(newPassword) ? null : "Password=" + newPassword + ";");
+                return true;
+            }
             if (providerType != DataProviderType.SQLite)
             {
                 message = "No engine to compact a " + providerType + " database here: " + path;

@@ -33,12 +33,12 @@ namespace ZALDETIA.Autoloader.Tests
             return port;
         }
 
-        private void WriteConfig(int port)
+        private void WriteConfig(int port, string settings = "")
         {
             File.WriteAllText(Path.Combine(m_sRoot, "autoloader.config"),
                 "<autoloader><log LogFileName=\"autoloader.log\" />"
                 + "<servers RemoteServer1=\"http://127.0.0.1:" + port + "\" AutoloaderService=\"/AutoloaderServices.asmx\""
-                + " SecureService=\"/SecureServices.asmx\" AccessConnectionString=\"\" /></autoloader>");
+                + " SecureService=\"/SecureServices.asmx\" AccessConnectionString=\"\"" + settings + " /></autoloader>");
         }
 
         private string Log()
@@ -53,12 +53,12 @@ namespace ZALDETIA.Autoloader.Tests
             Assert.Contains("Cannot read the configuration", Log());
         }
 
-        [Fact]
-        public void Run_SignsInWithTheCommandLineUser_AndStopsWhenRefused()
+        /// <summary>
+        /// A local stand-in for the web services: each SOAP call is recorded (path and body) and
+        /// answered with the result element that answer gives for its body.
+        /// </summary>
+        private HttpListener StartServer(int port, List<string> requests, Func<string, string> answer)
         {
-            int port = FreePort();
-            WriteConfig(port);
-            List<string> requests = new List<string>();
             HttpListener listener = new HttpListener();
             listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
             listener.Start();
@@ -71,10 +71,7 @@ namespace ZALDETIA.Autoloader.Tests
                         HttpListenerContext context = listener.GetContext();
                         string body = new StreamReader(context.Request.InputStream).ReadToEnd();
                         lock (requests) requests.Add(context.Request.Url.AbsolutePath + " " + body);
-                        string result = body.Contains("AuthenticateUserSimple")
-                            ? "<AuthenticateUserSimpleResponse xmlns=\"http://tempuri.org/\"><AuthenticateUserSimpleResult>false</AuthenticateUserSimpleResult><userID>00000000-0000-0000-0000-000000000000</userID><sessionID /></AuthenticateUserSimpleResponse>"
-                            : "<IsLoggedInRemotelyResponse xmlns=\"http://tempuri.org/\"><IsLoggedInRemotelyResult>false</IsLoggedInRemotelyResult></IsLoggedInRemotelyResponse>";
-                        byte[] reply = Encoding.UTF8.GetBytes("<?xml version=\"1.0\" encoding=\"utf-8\"?><soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Body>" + result + "</soap:Body></soap:Envelope>");
+                        byte[] reply = Encoding.UTF8.GetBytes("<?xml version=\"1.0\" encoding=\"utf-8\"?><soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Body>" + answer(body) + "</soap:Body></soap:Envelope>");
                         context.Response.ContentType = "text/xml; charset=utf-8";
                         context.Response.OutputStream.Write(reply, 0, reply.Length);
                         context.Response.Close();
@@ -87,6 +84,18 @@ namespace ZALDETIA.Autoloader.Tests
             });
             server.IsBackground = true;
             server.Start();
+            return listener;
+        }
+
+        [Fact]
+        public void Run_SignsInWithTheCommandLineUser_AndStopsWhenRefused()
+        {
+            int port = FreePort();
+            WriteConfig(port);
+            List<string> requests = new List<string>();
+            HttpListener listener = StartServer(port, requests, body => body.Contains("AuthenticateUserSimple")
+                ? "<AuthenticateUserSimpleResponse xmlns=\"http://tempuri.org/\"><AuthenticateUserSimpleResult>false</AuthenticateUserSimpleResult><userID>00000000-0000-0000-0000-000000000000</userID><sessionID /></AuthenticateUserSimpleResponse>"
+                : "<IsLoggedInRemotelyResponse xmlns=\"http://tempuri.org/\"><IsLoggedInRemotelyResult>false</IsLoggedInRemotelyResult></IsLoggedInRemotelyResponse>");
             try
             {
                 Assert.Equal((int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred, new Autoloader(m_sRoot, new[] { "jdoe", "secret", "BC", "1", "skipuserinteractionui" }).Run());
@@ -102,6 +111,56 @@ namespace ZALDETIA.Autoloader.Tests
             Assert.Contains("<userName>jdoe</userName>", requests[1]);
             Assert.Contains("<password>secret</password>", requests[1]);
             Assert.Contains("SessionID has expired", Log());
+        }
+
+        [Fact]
+        public void Run_SignedIn_MakesItsLocalDatabase_KeepsItsMachineId_AndFindsNoFileToUpdate()
+        {
+            int port = FreePort();
+            Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
+            WriteConfig(port, " GlobalCacheLocation=\"" + Path.Combine(m_sRoot, "cache") + "\"");
+            foreach (string file in new[] { "BlankBraberen.sdf", "DBSchemaUpdater.xml" })
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, file), Path.Combine(m_sRoot, file));
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "same");
+            ApplicationList applications = new ApplicationList();
+            applications.Add(new clsApplication { ID = Guid.NewGuid(), Name = "Client", InstallName = "a.txt", BasePath = "\\Client",
+                ManifestFile = "<ZALDETIAManifest version=\"1.0\"><Files><file name=\"\\a.txt\" version=\""
+                    + new AutoloaderLib.AutoloaderLib(m_sRoot).GenerateHashValue(Path.Combine(m_sRoot, "a.txt")) + "\" filesize=\"4\" filechunk=\"1\" /></Files></ZALDETIAManifest>" });
+            List<string> requests = new List<string>();
+            // Signs in, hands out the manifest; every other call finds nothing for this client.
+            HttpListener listener = StartServer(port, requests, body =>
+            {
+                if (body.Contains("AuthenticateUserSimple"))
+                    return "<AuthenticateUserSimpleResponse xmlns=\"http://tempuri.org/\"><AuthenticateUserSimpleResult>true</AuthenticateUserSimpleResult><userID>11111111-2222-3333-4444-555555555555</userID><sessionID>S1</sessionID></AuthenticateUserSimpleResponse>";
+                if (body.Contains("IsLoggedInRemotely"))
+                    return "<IsLoggedInRemotelyResponse xmlns=\"http://tempuri.org/\"><IsLoggedInRemotelyResult>" + body.Contains("<SessionID>S1</SessionID>").ToString().ToLower() + "</IsLoggedInRemotelyResult></IsLoggedInRemotelyResponse>";
+                if (body.Contains("GetServerManifestForUser"))
+                    return "<GetServerManifestForUserResponse xmlns=\"http://tempuri.org/\"><GetServerManifestForUserResult>Success</GetServerManifestForUserResult><xmlApplications>"
+                        + System.Security.SecurityElement.Escape(applications.GetSerialization()) + "</xmlApplications></GetServerManifestForUserResponse>";
+                if (body.Contains("GetReportingDBVersionAndPKVendors"))
+                    return "<GetReportingDBVersionAndPKVendorsResponse xmlns=\"http://tempuri.org/\"><reportingReturnCode>Failed</reportingReturnCode><vendorReturnCode>Failed</vendorReturnCode></GetReportingDBVersionAndPKVendorsResponse>";
+                string method = System.Text.RegularExpressions.Regex.Match(body, "<soap:Body><(\\w+)").Groups[1].Value;
+                return "<" + method + "Response xmlns=\"http://tempuri.org/\"><" + method + "Result>SystemError</" + method + "Result></" + method + "Response>";
+            });
+            int first, second;
+            try
+            {
+                first = new Autoloader(m_sRoot, new[] { "jdoe", "secret", "BC", "1", "skipuserinteractionui" }).Run();
+                second = new Autoloader(m_sRoot, new[] { "jdoe", "secret", "BC", "1", "skipuserinteractionui" }).Run();
+            }
+            finally
+            {
+                listener.Close();
+            }
+            // The first run makes Braberen.sdf from the blank and a machine id tied to its check
+            // file; the second keeps both. The local a.txt matches the server's: nothing to download.
+            Assert.Equal((int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded, first);
+            Assert.Equal((int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded, second);
+            Assert.Single(System.Text.RegularExpressions.Regex.Matches(Log(), "Created new local database"));
+            string checkFile = Assert.Single(Directory.GetFiles(m_sRoot, "*.donotcopy"));
+            Assert.Equal(Path.GetFileNameWithoutExtension(checkFile), new AutoloaderLib.AutoloaderLib(m_sRoot).GetMID().ToString());
+            Assert.Contains(requests, r => r.Contains("<GetServerManifestForUser") && r.Contains("<userID>11111111-2222-3333-4444-555555555555</userID>"));
+            Assert.False(File.Exists(Path.Combine(m_sRoot, "AutoloaderManifest.xml")));
         }
     }
 }
