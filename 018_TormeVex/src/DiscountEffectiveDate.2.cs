@@ -11,7 +11,7 @@ namespace TormeVex
     /// Preset discount period. Unlike DiscountEffectiveDate, its date setters cut StartDate to the
     /// start of the day and stretch EndDate to its last second.
     /// </summary>
-    public class PresetDiscountEffectiveDate : AWTSBinarySerialization
+    public partial class PresetDiscountEffectiveDate : AWTSBinarySerialization
     {
         //Class members
         private float m_fPercent;
@@ -305,7 +305,7 @@ namespace TormeVex
     /// Collection of PresetDiscountEffectiveDate items. Its XML wrapper element is
     /// PresetDiscountEffectiveDates.
     /// </summary>
-    public class PresetDiscountEffectiveDateList : AWTSBinarySerializationList<PresetDiscountEffectiveDate>
+    public partial class PresetDiscountEffectiveDateList : AWTSBinarySerializationList<PresetDiscountEffectiveDate>
     {
         public void GetSerialization(XmlWriter myXmlTextWriter)
         {

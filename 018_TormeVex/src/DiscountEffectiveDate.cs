@@ -11,7 +11,7 @@ namespace TormeVex
     /// One discount's effective period and percent, saved as XML or binary. PresetDiscount and
     /// IsSelected are in neither form, so they come back at their defaults after a load.
     /// </summary>
-    public class DiscountEffectiveDate : AWTSBinarySerialization
+    public partial class DiscountEffectiveDate : AWTSBinarySerialization
     {
         //Class members
         private Guid m_gDiscountID;
@@ -348,7 +348,7 @@ namespace TormeVex
     /// Collection of DiscountEffectiveDate items. Its XML wrapper element is
     /// DiscountEffectiveDates.
     /// </summary>
-    public class DiscountEffectiveDateList : AWTSBinarySerializationList<DiscountEffectiveDate>
+    public partial class DiscountEffectiveDateList : AWTSBinarySerializationList<DiscountEffectiveDate>
     {
         public void GetSerialization(XmlWriter myXmlTextWriter)
         {

@@ -22,7 +22,8 @@ namespace TormeVex
     {
         All = 0,
         Primary = 1,
-        Secondary = 2
+        Secondary = 2,
+        SingleQuote = 3
     }
 
     /// <summary>

@@ -15,6 +15,24 @@ namespace ZALDETIA.LocalDataAccess
     public static class DBFactory
     {
         /// <summary>
+        /// The provider of a local database file: SQLite when the file starts with the SQLite
+        /// header, else OleDb (an Access file).
+        /// </summary>
+        public static TormeVex.DataProviderType GetDataProviderType(string path)
+        {
+            byte[] header = new byte[16];
+            using (System.IO.FileStream stream = System.IO.File.OpenRead(path))
+            {
+                int read = stream.Read(header, 0, header.Length);
+                if (read == header.Length && System.Text.Encoding.ASCII.GetString(header) == "SQLite format 3\0")
+                {
+                    return TormeVex.DataProviderType.SQLite;
+                }
+            }
+            return TormeVex.DataProviderType.OleDb;
+        }
+
+        /// <summary>
         /// The connection string of the database file at path. SQLite keeps GUIDs as text, which the
         /// queries that compare them with quoted literals rely on.
         /// </summary>

@@ -1,0 +1,48 @@
+using System;
+using System.Xml.Linq;
+using WeltaRia.WebCommon;
+
+namespace TormeVex.ABTesting
+{
+    /// <summary>One A/B test, known by its code; kept as an abtestdefinition element or in the binary form.</summary>
+    [Serializable]
+    public class ABTestDefinition : AWTSBinarySerialization
+    {
+        private const short m_iBinarySerializeVersion = 1;
+
+        public ABTestDefinition() { }
+
+        /// <summary>Reads the code attribute of an abtestdefinition element.</summary>
+        public ABTestDefinition(XElement element)
+        {
+            Code = (string)element.Attribute("code");
+        }
+
+        public string Code { get; set; }
+
+        public XElement GetElement()
+        {
+            return new XElement("abtestdefinition", new XAttribute("code", Code ?? string.Empty));
+        }
+
+        protected override byte[] GetBinarySerialization(SerializationWriter writer, bool CalledFromParent)
+        {
+            writer.WriteOptimized(m_iBinarySerializeVersion);
+            writer.Write(Code);
+            return SerializationWriter.ReturnData(writer, CalledFromParent);
+        }
+
+        protected override void LoadBinarySerialization(SerializationReader reader, bool CalledFromParent)
+        {
+            if (reader.ReadOptimizedInt16() != m_iBinarySerializeVersion)
+            {
+                throw new Exception(SerializationReader.GetVersionMismatchMessage());
+            }
+            Code = reader.ReadString();
+            if (!CalledFromParent)
+            {
+                reader.Close();
+            }
+        }
+    }
+}

@@ -1,0 +1,18 @@
+using System.Xml;
+
+namespace TormeVex
+{
+    /// <summary>The promotions applied to a quote, written as one AppliedPromotionList element.</summary>
+    public class AppliedPromotionList
+    {
+        public void GetSerialization(XmlWriter myXmlTextWriter)
+        {
+            myXmlTextWriter.WriteStartElement("AppliedPromotionList");
+            myXmlTextWriter.WriteEndElement();
+        }
+
+        public void LoadSerialization(XmlNode RootNode)
+        {
+        }
+    }
+}

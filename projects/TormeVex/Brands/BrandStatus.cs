@@ -1,0 +1,9 @@
+namespace TormeVex.Brands
+{
+    /// <summary>A brand's state, stored as an int; Unknown also means no status filter.</summary>
+    public enum BrandStatus
+    {
+        Unknown = 0,
+        Active = 1
+    }
+}

@@ -1,0 +1,7 @@
+namespace TormeVex
+{
+    /// <summary>One item a combo box data source function returns.</summary>
+    public class ComboBoxItemData
+    {
+    }
+}

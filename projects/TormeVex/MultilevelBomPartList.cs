@@ -1,0 +1,10 @@
+using System;
+
+namespace TormeVex
+{
+    /// <summary>The parts of an assembly.</summary>
+    [Serializable]
+    public class MultilevelBomPartList : ZALDETIAArrayList
+    {
+    }
+}

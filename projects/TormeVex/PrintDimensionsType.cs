@@ -1,0 +1,8 @@
+namespace TormeVex
+{
+    /// <summary>Which dimensions a report prints.</summary>
+    public enum PrintDimensionsType
+    {
+        None = 0
+    }
+}

@@ -1,0 +1,10 @@
+namespace TormeVex.ProductGroups
+{
+    /// <summary>The stage whose dates an availability check uses.</summary>
+    public enum ProductGroupStages
+    {
+        Quote,
+        Order,
+        Ship
+    }
+}

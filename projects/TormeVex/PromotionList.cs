@@ -1,0 +1,18 @@
+using System.Xml;
+
+namespace TormeVex
+{
+    /// <summary>The promotions a configurator offers, written as one PromotionList element.</summary>
+    public class PromotionList
+    {
+        public void GetSerialization(XmlWriter myXmlTextWriter)
+        {
+            myXmlTextWriter.WriteStartElement("PromotionList");
+            myXmlTextWriter.WriteEndElement();
+        }
+
+        public void LoadSerialization(XmlNode RootNode)
+        {
+        }
+    }
+}

@@ -1,0 +1,19 @@
+using System;
+
+namespace TormeVex.TerminalServer
+{
+    /// <summary>Whether the program runs in a terminal-server session, and where it is installed.</summary>
+    public static class TerminalServer
+    {
+        public static bool IsTerminalSession()
+        {
+            return System.Windows.Forms.SystemInformation.TerminalServerSession;
+        }
+
+        /// <summary>The folder the program runs from, which every session shares.</summary>
+        public static string GetTrueBaseDirectory()
+        {
+            return AppDomain.CurrentDomain.BaseDirectory;
+        }
+    }
+}

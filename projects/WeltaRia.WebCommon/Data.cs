@@ -1,0 +1,30 @@
+using System.Text;
+
+namespace WeltaRia.WebCommon.Encryption
+{
+    /// <summary>
+    /// Bytes to encrypt or that were decrypted; text is turned into bytes in the encoding given.
+    /// </summary>
+    public class Data
+    {
+        /// <summary>
+        /// Windows-1252, the encoding of services older than version 12.
+        /// </summary>
+        public static Encoding CODE_PAGE_1252
+        {
+            get { return Encoding.GetEncoding(1252); }
+        }
+
+        public byte[] Bytes { get; private set; }
+
+        public Data(byte[] bytes)
+        {
+            Bytes = bytes;
+        }
+
+        public Data(string text, Encoding encoding)
+        {
+            Bytes = encoding.GetBytes(text);
+        }
+    }
+}

@@ -1,0 +1,33 @@
+namespace WeltaRia.WebCommon
+{
+    /// <summary>
+    /// Outcome of a call to the web services. The names are those of the services' generated
+    /// proxies (part 007's sAutoloader.ReturnCodes); a key exchange that succeeds answers Success,
+    /// which its callers also name KeyExchangeSuccess.
+    /// </summary>
+    public enum ReturnCodes
+    {
+        BadUserNameOrPassword,
+        NetworkProblems,
+        InvalidSessionID,
+        BadUserID,
+        Success,
+        SystemClosed,
+        UserLocked,
+        SystemError,
+        QuoteExpired,
+        QuoteInvalid,
+        ServerError,
+        DataConcurrencyError,
+        DBNull,
+        AccessServerDatabaseError,
+        InvalidDirectory,
+        InvalidFile,
+        QuoteLocked,
+        UserNotFound,
+        Canceled,
+        SupportIssue,
+        ReturnCodesComplete,
+        KeyExchangeSuccess = Success,
+    }
+}
