@@ -122,7 +122,7 @@ namespace ZALDETIA.RemoteServicesManager
 			{
 				// Every failure is appended to a log beside the assembly instead of being shown to
 				// the user.
-				WriteErrorFile(sAppPath + @"\RemoteS.log", ex.Message + ex.Source + ex.StackTrace);
+				WriteErrorFile(Path.Combine(sAppPath, "RemoteS.log"), ex.Message + ex.Source + ex.StackTrace);
 			}
 		}
 

@@ -1,0 +1,13 @@
+using ZALDETIA.User;
+
+namespace ZALDETIA.ApplicationObject
+{
+    /// <summary>
+    /// The running application's shared state, handed to each screen and plug-in: here the
+    /// logged-in user, whose rights decide what they may see.
+    /// </summary>
+    public class clsApplicationObject
+    {
+        public clsUser User { get; set; }
+    }
+}
