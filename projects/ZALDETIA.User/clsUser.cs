@@ -10,6 +10,12 @@ namespace ZALDETIA.User
     public class clsUser
     {
         private string m_sSecurityXML = "<ZALDETIASecurity />";
+        private ZALDETIA.ApplicationPrefs.ApplicationPrefs m_oApplicationPreferences = new ZALDETIA.ApplicationPrefs.ApplicationPrefs();
+
+        public ZALDETIA.ApplicationPrefs.ApplicationPrefs ApplicationPreferences
+        {
+            get { return m_oApplicationPreferences; }
+        }
 
         public string SecurityXML
         {
