@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 
 namespace TormeVex.Quotation
@@ -5,7 +6,15 @@ namespace TormeVex.Quotation
     /// <summary>A line item under a line item master, with the sub-lines under it.</summary>
     public class clsLineItem
     {
+        public Guid LineItemID { get; set; } = Guid.NewGuid();
         public bool Backordered { get; set; }
+        public ProductionStatus productionStatus { get; set; }
+        public int LeadTime { get; set; }
+        public int PurchasingLeadTime { get; set; }
+        public clsPOLineItem POLineItem { get; set; }
+
+        /// <summary>The two user-defined fields of the line item.</summary>
+        public string[] ExtraFields { get; } = new string[2];
 
         public List<clsLineItem> LineItems { get; } = new List<clsLineItem>();
     }

@@ -9,6 +9,21 @@ namespace TormeVex.Quotation
     {
         public Guid LineItemMasterID { get; set; } = Guid.NewGuid();
 
+        public string LineItemMasterName { get; set; }
+        public int Number { get; set; }
+        public string Description { get; set; }
+        public string Room { get; set; }
+        public float Quantity { get; set; }
+        public bool QuantityCanHaveDecimal { get; set; }
+        public int LeadTime { get; set; }
+        public int PurchasingLeadTime { get; set; }
+        public Guid ConfiguratorID { get; set; }
+        public Guid ConfiguratorVersion { get; set; }
+        public string UnitConfiguration { get; set; }
+        public string HashCode { get; set; }
+        public string HashCodeNoLineNumbers { get; set; }
+        public string HashCodeLineItemNumbers { get; set; }
+
         public List<clsLineItem> LineItems { get; } = new List<clsLineItem>();
 
         public List<clsLineItemMaster> LineItemMasters { get; } = new List<clsLineItemMaster>();
@@ -19,6 +34,12 @@ namespace TormeVex.Quotation
         public int LineItemCount()
         {
             return LineItems.Count;
+        }
+
+        /// <summary>The line item with this ID, or null when the line has none.</summary>
+        public clsLineItem GetLineItem(Guid lineItemID)
+        {
+            return LineItems.Find(item => item.LineItemID == lineItemID);
         }
 
         /// <summary>&lt;LineItemMaster ID=".." LineItems="n"&gt; with a &lt;Drawing Name=".."/&gt; per drawing and nested sub-lines.</summary>

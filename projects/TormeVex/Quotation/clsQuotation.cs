@@ -1,11 +1,12 @@
 using System;
+using System.Collections;
 using System.Collections.Generic;
 using System.Xml;
 
 namespace TormeVex.Quotation
 {
     /// <summary>A quote: its header, project, lines and attachments.</summary>
-    public class clsQuotation
+    public class clsQuotation : IEnumerable
     {
         public Guid QuotationID { get; set; }
         public Guid ClientID { get; set; }
@@ -15,6 +16,45 @@ namespace TormeVex.Quotation
 
         /// <summary>Who is working on the quote.</summary>
         public PersonalInfoTag PIT { get; set; } = new PersonalInfoTag();
+
+        public string QuotationName { get; set; }
+        public string UserQuoteNumber { get; set; }
+        public QuoteStatus Status { get; set; }
+        public QuoteLocations Location { get; set; }
+        public clsQuoteHeader QuoteHeader { get; set; }
+        public int QuoteDataVersion { get; set; }
+        public string AdditionalFields { get; set; }
+        public string IntegrationID { get; set; }
+        public string PONumber { get; set; }
+        public string TrackingNumber { get; set; }
+        public string XMLAcknowledgement { get; set; }
+        public string XMLCertificate { get; set; }
+        public DateTime CreationDate { get; set; }
+        public DateTime DateRequested { get; set; }
+        public DateTime ExpirationDate { get; set; }
+        public DateTime OrderDate { get; set; }
+        public DateTime FirstOrderDate { get; set; }
+        public DateTime ShipDate { get; set; }
+        public DateTime BookDate { get; set; }
+        public DateTime LastServerUpdate { get; set; }
+        public DateTime EarliestLastRevisionDateFromServer { get; set; }
+        public double TotalFreightCharges { get; set; }
+        public double TotalSalesTax { get; set; }
+        public QuoteErrors QuoteError { get; set; }
+        public string QuoteErrorMessage { get; set; }
+        public QuoteFlags QuoteFlag { get; set; }
+        public string QuoteFlagMessage { get; set; }
+        public bool WasBooked { get; set; }
+        public int WasCertified { get; set; }
+        public bool HasLinesThatHaveNotBeenOrdered { get; set; }
+        public int ChangeOrderNumber { get; set; }
+        public int RevisionNumber { get; set; }
+        public QuoteVerificationStatuses QuoteVerificationStatus { get; set; }
+        public Guid QuoteVerificationCompletedUserID { get; set; }
+        public Guid QuoteVerificationStatusModifiedUserID { get; set; }
+
+        /// <summary>The ten user-defined fields of the quote.</summary>
+        public string[] ExtraFields { get; } = new string[10];
 
         public List<clsLineItemMaster> LineItemMasters { get; } = new List<clsLineItemMaster>();
         public List<QuoteAttachmentBase> QuoteAttachments { get; } = new List<QuoteAttachmentBase>();
@@ -33,6 +73,18 @@ namespace TormeVex.Quotation
         public void AddLineItemMaster(clsLineItemMaster oIM)
         {
             LineItemMasters.Add(oIM);
+        }
+
+        /// <summary>The line with this ID, or null when the quote has none.</summary>
+        public clsLineItemMaster GetLineItemMaster(Guid lineItemMasterID)
+        {
+            return LineItemMasters.Find(master => master.LineItemMasterID == lineItemMasterID);
+        }
+
+        /// <summary>The quote's lines, in order.</summary>
+        public IEnumerator GetEnumerator()
+        {
+            return LineItemMasters.GetEnumerator();
         }
 
         /// <summary>&lt;Quotation ...&gt; with a &lt;LineItemMaster&gt; per line and an &lt;Attachment&gt; per attachment.</summary>

@@ -1,0 +1,8 @@
+namespace TormeVex.Quotation
+{
+    /// <summary>The production state of a line item; stored as an int.</summary>
+    public enum ProductionStatus
+    {
+
+    }
+}

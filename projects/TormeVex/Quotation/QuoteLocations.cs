@@ -1,0 +1,8 @@
+namespace TormeVex.Quotation
+{
+    /// <summary>Where a quote is kept; stored as an int.</summary>
+    public enum QuoteLocations
+    {
+
+    }
+}

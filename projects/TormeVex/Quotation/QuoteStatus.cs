@@ -1,0 +1,8 @@
+namespace TormeVex.Quotation
+{
+    /// <summary>The state of a quote in its life; stored as an int.</summary>
+    public enum QuoteStatus
+    {
+        Nothing
+    }
+}

@@ -1,0 +1,10 @@
+using System;
+
+namespace TormeVex.Quotation
+{
+    /// <summary>The purchase order data of a line item.</summary>
+    public class clsPOLineItem
+    {
+        public DateTime BookDate { get; set; }
+    }
+}

@@ -1,0 +1,10 @@
+namespace TormeVex.Scheduling
+{
+    /// <summary>Where an assembly is in production; stored as an int (0 when none is recorded).</summary>
+    public enum AssemblyStatus
+    {
+        NotScheduled = 0,
+        InProduction = 1,
+        Complete = 2
+    }
+}

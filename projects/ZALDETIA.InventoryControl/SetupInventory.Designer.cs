@@ -1,0 +1,9 @@
+using ZALDETIA.BaseControls;
+
+namespace ZALDETIA.InventoryControl
+{
+	public partial class SetupInventory
+	{
+		private BaseControl baseControl1;
+	}
+}
