@@ -7,6 +7,12 @@ namespace TormeVex.Quotation
     public class clsLineItem
     {
         public Guid LineItemID { get; set; } = Guid.NewGuid();
+        public int Number { get; set; }
+        public string Description { get; set; } = string.Empty;
+        public CanceledStatus Canceled { get; set; }
+        public double DealerPrice { get; set; }
+        public double CustomerPrice { get; set; }
+        public LineItemExtraData ExtraDataClass { get; } = new LineItemExtraData();
         public bool Backordered { get; set; }
         public ProductionStatus productionStatus { get; set; }
         public int LeadTime { get; set; }

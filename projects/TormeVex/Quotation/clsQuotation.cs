@@ -19,6 +19,7 @@ namespace TormeVex.Quotation
 
         public string QuotationName { get; set; }
         public string UserQuoteNumber { get; set; }
+        public string QuoteNumber { get; set; }
         public QuoteStatus Status { get; set; }
         public QuoteLocations Location { get; set; }
         public clsQuoteHeader QuoteHeader { get; set; }
@@ -73,6 +74,11 @@ namespace TormeVex.Quotation
         public void AddLineItemMaster(clsLineItemMaster oIM)
         {
             LineItemMasters.Add(oIM);
+        }
+
+        public int LineItemMasterCount()
+        {
+            return LineItemMasters.Count;
         }
 
         /// <summary>The line with this ID, or null when the quote has none.</summary>

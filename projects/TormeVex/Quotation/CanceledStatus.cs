@@ -1,0 +1,9 @@
+namespace TormeVex.Quotation
+{
+    /// <summary>Whether a line item is still on the order.</summary>
+    public enum CanceledStatus
+    {
+        Active,
+        Canceled,
+    }
+}

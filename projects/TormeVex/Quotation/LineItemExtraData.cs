@@ -1,0 +1,10 @@
+using TormeVex.NameValue;
+
+namespace TormeVex.Quotation
+{
+    /// <summary>A line item's extra data: its named extra fields.</summary>
+    public class LineItemExtraData
+    {
+        public clsNameValueList ExtraFields { get; } = new clsNameValueList();
+    }
+}
