@@ -16,5 +16,8 @@ namespace TormeVex
         public bool MessageRead { get; set; }
         public bool ErrorOccurred { get; set; }
         public string ErrorMessage { get; set; }
+
+        /// <summary>Why the message was queued; the local messages of one reason are deleted together.</summary>
+        public int ReasonCode { get; set; }
     }
 }

@@ -1,7 +1,10 @@
 using System;
 using System.Collections.Generic;
 using System.Data.Common;
+using System.Globalization;
 using System.IO;
+using System.Reflection;
+using System.Xml;
 using TormeVex;
 using TormeVex.Brands;
 using TormeVex.Quotation;
@@ -49,6 +52,7 @@ namespace ZALDETIA.LocalDataAccess
             DbConnection connection = DBFactory.GetConnection(m_eBraberenDBType,
                 DBFactory.GetConnectionString(m_eBraberenDBType, m_sDatabasePath, DBSecurity.GetLocalDBPassword(m_eBraberenDBType, m_sDatabasePath)));
             connection.Open();
+            CreateLocalTables(connection);
             return connection;
         }
 
@@ -110,7 +114,9 @@ namespace ZALDETIA.LocalDataAccess
                 return null;
             }
             clsQuotation stored = new clsQuotation();
-            stored.LoadSerialization(ReadZipped(file));
+            string serialization = ReadZipped(file);
+            stored.LoadSerialization(serialization);
+            LoadQuoteFields(serialization, oQD);
             if (!LoadLines)
             {
                 stored.LineItemMasters.Clear();
@@ -123,14 +129,100 @@ namespace ZALDETIA.LocalDataAccess
         {
             lock (m_oLockObject)
             {
-                Directory.CreateDirectory(msSavePath + quote.QuotationID.ToString() + "-D\\Lines\\");
-                File.WriteAllBytes(QuoteFileName(msSavePath, quote.QuotationID), Zip.ZipData(quote.GetSerialization(), cPassword));
-                foreach (clsLineItemMaster master in quote.LineItemMasters)
-                {
-                    File.WriteAllBytes(msSavePath + quote.QuotationID.ToString() + "-D\\Lines\\" + master.LineItemMasterID.ToString(), Zip.ZipData(master.GetSerialization(), cPassword));
-                }
+                SaveQuoteFiles(quote, new List<clsLineItemMaster>());
                 quoteHistoryID = Guid.NewGuid();
                 return true;
+            }
+        }
+
+        /// <summary>
+        /// Writes the quote file, with keptLines beside the quote's own lines and the quote's fields
+        /// on its root, and a file for each of the quote's lines.
+        /// </summary>
+        private void SaveQuoteFiles(clsQuotation quote, List<clsLineItemMaster> keptLines)
+        {
+            Directory.CreateDirectory(msSavePath + quote.QuotationID.ToString() + "-D\\Lines\\");
+            XmlDocument doc = new XmlDocument();
+            doc.LoadXml(quote.GetSerialization());
+            foreach (clsLineItemMaster master in keptLines)
+            {
+                XmlDocument line = new XmlDocument();
+                line.LoadXml(master.GetSerialization());
+                doc.DocumentElement.AppendChild(doc.ImportNode(line.DocumentElement, true));
+            }
+            SaveQuoteFields(quote, doc.DocumentElement);
+            File.WriteAllBytes(QuoteFileName(msSavePath, quote.QuotationID), Zip.ZipData(doc.OuterXml, cPassword));
+            foreach (clsLineItemMaster master in quote.LineItemMasters)
+            {
+                File.WriteAllBytes(msSavePath + quote.QuotationID.ToString() + "-D\\Lines\\" + master.LineItemMasterID.ToString(), Zip.ZipData(master.GetSerialization(), cPassword));
+            }
+        }
+
+        /// <summary>The quote's own values that its serialization leaves out: dates, numbers, texts, statuses and IDs.</summary>
+        private static IEnumerable<PropertyInfo> QuoteFields()
+        {
+            foreach (PropertyInfo field in typeof(clsQuotation).GetProperties())
+            {
+                Type type = field.PropertyType;
+                if (field.GetSetMethod() != null && (type == typeof(string) || type.IsPrimitive || type.IsEnum || type == typeof(Guid) || type == typeof(DateTime)))
+                {
+                    yield return field;
+                }
+            }
+        }
+
+        /// <summary>Puts the quote's fields, its extra fields and its header on the quote file's root, beside what its serialization holds.</summary>
+        private static void SaveQuoteFields(clsQuotation quote, XmlElement root)
+        {
+            foreach (PropertyInfo field in QuoteFields())
+            {
+                object value = field.GetValue(quote, null);
+                if (value != null && !root.HasAttribute(field.Name))
+                {
+                    root.SetAttribute(field.Name, value is DateTime ? XmlConvert.ToString((DateTime)value, XmlDateTimeSerializationMode.RoundtripKind) : Convert.ToString(value, CultureInfo.InvariantCulture));
+                }
+            }
+            for (int i = 0; i < quote.ExtraFields.Length; i++)
+            {
+                if (quote.ExtraFields[i] != null)
+                {
+                    root.SetAttribute("Field" + (i + 1), quote.ExtraFields[i]);
+                }
+            }
+            if (quote.QuoteHeader != null && quote.QuoteHeader.QuoteHeaderXML != null)
+            {
+                root.SetAttribute("QuoteHeader", quote.QuoteHeader.QuoteHeaderXML);
+            }
+        }
+
+        /// <summary>Gives the quote the fields that SaveQuoteFields put on the quote file's root.</summary>
+        private static void LoadQuoteFields(string serialization, clsQuotation quote)
+        {
+            XmlDocument doc = new XmlDocument();
+            doc.LoadXml(serialization);
+            XmlElement root = doc.DocumentElement;
+            foreach (PropertyInfo field in QuoteFields())
+            {
+                if (root.HasAttribute(field.Name))
+                {
+                    string value = root.GetAttribute(field.Name);
+                    Type type = field.PropertyType;
+                    field.SetValue(quote, type == typeof(DateTime) ? XmlConvert.ToDateTime(value, XmlDateTimeSerializationMode.RoundtripKind)
+                        : type == typeof(Guid) ? new Guid(value)
+                        : type.IsEnum ? Enum.Parse(type, value)
+                        : Convert.ChangeType(value, type, CultureInfo.InvariantCulture), null);
+                }
+            }
+            for (int i = 0; i < quote.ExtraFields.Length; i++)
+            {
+                if (root.HasAttribute("Field" + (i + 1)))
+                {
+                    quote.ExtraFields[i] = root.GetAttribute("Field" + (i + 1));
+                }
+            }
+            if (root.HasAttribute("QuoteHeader"))
+            {
+                quote.QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = root.GetAttribute("QuoteHeader") };
             }
         }
 

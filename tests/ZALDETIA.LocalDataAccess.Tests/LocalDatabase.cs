@@ -28,8 +28,8 @@ namespace ZALDETIA.LocalDataAccess.Tests
             Execute("CREATE TABLE AppPreferences (ID GUID PRIMARY KEY, UserID GUID, Name TEXT, Data TEXT)");
             Execute("CREATE TABLE QuoteAppPreferences (ID GUID PRIMARY KEY, QuoteID GUID, Name TEXT, Data TEXT)");
             Execute("CREATE TABLE DeferredConversions (ID INT PRIMARY KEY, Name TEXT, Completed INT)");
-            Execute("CREATE TABLE Quotes (QuoteID GUID, QuoteNumber TEXT)");
-            Execute("CREATE TABLE QuotesToQuotes (ParentQuoteID GUID, ChildQuoteID GUID, comment TEXT, Parentquotenumber TEXT, Childquotenumber TEXT, ChildType INT)");
+            // The quote tables that clsDataAccess creates on its first connection, made here so that rows go in first.
+            Open().GetQuoteStatus(Guid.Empty);
         }
 
         public string DatabaseFile
