@@ -42,7 +42,10 @@ namespace TormeVex.Quotation
             return LineItems.Find(item => item.LineItemID == lineItemID);
         }
 
-        /// <summary>&lt;LineItemMaster ID=".." LineItems="n"&gt; with a &lt;Drawing Name=".."/&gt; per drawing and nested sub-lines.</summary>
+        /// <summary>
+        /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields as attributes, a &lt;Drawing Name=".."/&gt;
+        /// per drawing, a &lt;LineItem ID=".." ...&gt; per line item (its sub-lines nested) and nested sub-lines.
+        /// </summary>
         public string GetSerialization()
         {
             XmlDocument doc = new XmlDocument();
@@ -54,18 +57,57 @@ namespace TormeVex.Quotation
         {
             XmlElement master = doc.CreateElement("LineItemMaster");
             master.SetAttribute("ID", LineItemMasterID.ToString());
-            master.SetAttribute("LineItems", LineItems.Count.ToString());
+            master.SetAttribute("Name", LineItemMasterName ?? string.Empty);
+            master.SetAttribute("Number", XmlConvert.ToString(Number));
+            master.SetAttribute("Description", Description ?? string.Empty);
+            master.SetAttribute("Room", Room ?? string.Empty);
+            master.SetAttribute("Quantity", XmlConvert.ToString(Quantity));
+            master.SetAttribute("QuantityCanHaveDecimal", XmlConvert.ToString(QuantityCanHaveDecimal));
+            master.SetAttribute("LeadTime", XmlConvert.ToString(LeadTime));
+            master.SetAttribute("PurchasingLeadTime", XmlConvert.ToString(PurchasingLeadTime));
+            master.SetAttribute("ConfiguratorID", ConfiguratorID.ToString());
+            master.SetAttribute("ConfiguratorVersion", ConfiguratorVersion.ToString());
+            master.SetAttribute("UnitConfiguration", UnitConfiguration ?? string.Empty);
+            master.SetAttribute("HashCode", HashCode ?? string.Empty);
+            master.SetAttribute("HashCodeNoLineNumbers", HashCodeNoLineNumbers ?? string.Empty);
+            master.SetAttribute("HashCodeLineItemNumbers", HashCodeLineItemNumbers ?? string.Empty);
             foreach (string drawing in DrawingFileNames)
             {
                 XmlElement element = doc.CreateElement("Drawing");
                 element.SetAttribute("Name", drawing);
                 master.AppendChild(element);
             }
+            foreach (clsLineItem item in LineItems)
+            {
+                master.AppendChild(WriteLineItem(doc, item));
+            }
             foreach (clsLineItemMaster sub in LineItemMasters)
             {
                 master.AppendChild(sub.Write(doc));
             }
             return master;
+        }
+
+        private static XmlElement WriteLineItem(XmlDocument doc, clsLineItem item)
+        {
+            XmlElement element = doc.CreateElement("LineItem");
+            element.SetAttribute("ID", item.LineItemID.ToString());
+            element.SetAttribute("Number", XmlConvert.ToString(item.Number));
+            element.SetAttribute("Description", item.Description ?? string.Empty);
+            element.SetAttribute("ProductionStatus", XmlConvert.ToString((int)item.productionStatus));
+            element.SetAttribute("LeadTime", XmlConvert.ToString(item.LeadTime));
+            element.SetAttribute("PurchasingLeadTime", XmlConvert.ToString(item.PurchasingLeadTime));
+            element.SetAttribute("Field1", item.ExtraFields[0] ?? string.Empty);
+            element.SetAttribute("Field2", item.ExtraFields[1] ?? string.Empty);
+            if (item.POLineItem != null)
+            {
+                element.SetAttribute("BookDate", XmlConvert.ToString(item.POLineItem.BookDate, XmlDateTimeSerializationMode.RoundtripKind));
+            }
+            foreach (clsLineItem sub in item.LineItems)
+            {
+                element.AppendChild(WriteLineItem(doc, sub));
+            }
+            return element;
         }
 
         public void LoadSerialization(string serialization)
@@ -78,11 +120,21 @@ namespace TormeVex.Quotation
         private void Read(XmlElement master)
         {
             LineItemMasterID = new Guid(master.GetAttribute("ID"));
+            LineItemMasterName = master.GetAttribute("Name");
+            Number = XmlConvert.ToInt32(master.GetAttribute("Number"));
+            Description = master.GetAttribute("Description");
+            Room = master.GetAttribute("Room");
+            Quantity = XmlConvert.ToSingle(master.GetAttribute("Quantity"));
+            QuantityCanHaveDecimal = XmlConvert.ToBoolean(master.GetAttribute("QuantityCanHaveDecimal"));
+            LeadTime = XmlConvert.ToInt32(master.GetAttribute("LeadTime"));
+            PurchasingLeadTime = XmlConvert.ToInt32(master.GetAttribute("PurchasingLeadTime"));
+            ConfiguratorID = new Guid(master.GetAttribute("ConfiguratorID"));
+            ConfiguratorVersion = new Guid(master.GetAttribute("ConfiguratorVersion"));
+            UnitConfiguration = master.GetAttribute("UnitConfiguration");
+            HashCode = master.GetAttribute("HashCode");
+            HashCodeNoLineNumbers = master.GetAttribute("HashCodeNoLineNumbers");
+            HashCodeLineItemNumbers = master.GetAttribute("HashCodeLineItemNumbers");
             LineItems.Clear();
-            for (int i = int.Parse(master.GetAttribute("LineItems")); i > 0; i--)
-            {
-                LineItems.Add(new clsLineItem());
-            }
             DrawingFileNames.Clear();
             LineItemMasters.Clear();
             foreach (XmlElement child in master.ChildNodes)
@@ -91,6 +143,10 @@ namespace TormeVex.Quotation
                 {
                     DrawingFileNames.Add(child.GetAttribute("Name"));
                 }
+                else if (child.Name == "LineItem")
+                {
+                    LineItems.Add(ReadLineItem(child));
+                }
                 else if (child.Name == "LineItemMaster")
                 {
                     clsLineItemMaster sub = new clsLineItemMaster();
@@ -98,6 +154,28 @@ namespace TormeVex.Quotation
                     LineItemMasters.Add(sub);
                 }
             }
+        }
+
+        private static clsLineItem ReadLineItem(XmlElement element)
+        {
+            clsLineItem item = new clsLineItem();
+            item.LineItemID = new Guid(element.GetAttribute("ID"));
+            item.Number = XmlConvert.ToInt32(element.GetAttribute("Number"));
+            item.Description = element.GetAttribute("Description");
+            item.productionStatus = (ProductionStatus)XmlConvert.ToInt32(element.GetAttribute("ProductionStatus"));
+            item.LeadTime = XmlConvert.ToInt32(element.GetAttribute("LeadTime"));
+            item.PurchasingLeadTime = XmlConvert.ToInt32(element.GetAttribute("PurchasingLeadTime"));
+            item.ExtraFields[0] = element.GetAttribute("Field1");
+            item.ExtraFields[1] = element.GetAttribute("Field2");
+            if (element.HasAttribute("BookDate"))
+            {
+                item.POLineItem = new clsPOLineItem { BookDate = XmlConvert.ToDateTime(element.GetAttribute("BookDate"), XmlDateTimeSerializationMode.RoundtripKind) };
+            }
+            foreach (XmlElement sub in element.ChildNodes)
+            {
+                item.LineItems.Add(ReadLineItem(sub));
+            }
+            return item;
         }
     }
 }
