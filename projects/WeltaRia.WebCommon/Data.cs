@@ -26,5 +26,16 @@ namespace WeltaRia.WebCommon.Encryption
         {
             Bytes = encoding.GetBytes(text);
         }
+
+        /// <summary>The bytes as hexadecimal digits, two a byte (e.g. 0A FF gives "0AFF").</summary>
+        public string ToHex()
+        {
+            StringBuilder hex = new StringBuilder(Bytes.Length * 2);
+            foreach (byte b in Bytes)
+            {
+                hex.Append(b.ToString("X2"));
+            }
+            return hex.ToString();
+        }
     }
 }
