@@ -17,6 +17,33 @@ namespace ZALDETIA.User
             get { return m_oApplicationPreferences; }
         }
 
+        /// <summary>True for the manufacturer's own users, who see internal items.</summary>
+        public bool Manufacturer { get; set; }
+
+        /// <summary>
+        /// Loads the user from its serialization: a &lt;User&gt; element whose children are the
+        /// user's fields (&lt;Manufacturer&gt;true&lt;/Manufacturer&gt;, &lt;SecurityXML&gt; with the rights
+        /// XML as text); fields that are absent keep their values.
+        /// </summary>
+        public void LoadSerialization(string xml)
+        {
+            XmlDocument doc = new XmlDocument();
+            doc.XmlResolver = null;
+            doc.LoadXml(xml);
+            foreach (XmlNode field in doc.DocumentElement.ChildNodes)
+            {
+                switch (field.Name)
+                {
+                    case "Manufacturer":
+                        Manufacturer = XmlConvert.ToBoolean(field.InnerText);
+                        break;
+                    case "SecurityXML":
+                        SecurityXML = field.InnerText;
+                        break;
+                }
+            }
+        }
+
         public string SecurityXML
         {
             get { return m_sSecurityXML; }

@@ -1,0 +1,8 @@
+namespace ZALDETIA.NonConfiguredParts
+{
+	/// <summary>Unit of an item's length.</summary>
+	public enum UnitOfMeasurement
+	{
+		inches
+	}
+}
