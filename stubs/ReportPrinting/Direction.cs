@@ -3,6 +3,7 @@ namespace ReportPrinting
 {
     public enum Direction
     {
-        Horizontal
+        Horizontal,
+        Vertical
     }
 }

@@ -23,6 +23,8 @@ namespace ReportPrinting
 
         public void FinishLinearLayout() { }
 
+        public void AddText(string text) => AddText(text, TextStyle.Normal);
+
         public void AddText(string text, TextStyle style)
             => _document.Items.Add(new ReportDocument.Text { Value = text, Style = style });
 
@@ -33,6 +35,13 @@ namespace ReportPrinting
         {
             _table = new ReportDocument.Table { View = dataView, ShowHeader = showHeader };
             _document.Items.Add(_table);
+        }
+
+        /// <summary>As AddTable(dataView, showHeader), the columns sharing percentWidth of the page's width.</summary>
+        public void AddTable(DataView dataView, bool showHeader, int percentWidth)
+        {
+            AddTable(dataView, showHeader);
+            _table.PercentWidth = percentWidth;
         }
 
         /// <summary>Adds a column of the last table: the field, its header and its width in inches.</summary>

@@ -14,7 +14,7 @@ namespace ReportPrinting
         internal class Text : Item { public string Value; public TextStyle Style; }
         internal class PageBreak : Item { }
         internal class Column { public string Field; public string Header; public float Width; }
-        internal class Table : Item { public DataView View; public bool ShowHeader; public List<Column> Columns = new List<Column>(); }
+        internal class Table : Item { public DataView View; public bool ShowHeader; public int PercentWidth; public List<Column> Columns = new List<Column>(); }
 
         internal readonly List<Item> Items = new List<Item>();
         internal string[] PageHeader;
@@ -62,11 +62,12 @@ namespace ReportPrinting
                 }
                 if (item is Text text)
                 {
-                    float height = text.Style.Font.GetHeight(g) * 1.5f;
+                    float height = text.Style.Font.GetHeight(g) * 1.5f + (text.Style.MarginTop + text.Style.MarginBottom) * 100f;
                     if (y + height > area.Bottom && y > top)
                         break;
-                    g.DrawString(text.Value, text.Style.Font, Brushes.Black, area.Left, y);
-                    y += height;
+                    y += text.Style.MarginTop * 100f;
+                    g.DrawString(text.Value, text.Style.Font, text.Style.Brush, area.Left, y);
+                    y += height - text.Style.MarginTop * 100f;
                     _item++;
                     continue;
                 }
@@ -82,17 +83,26 @@ namespace ReportPrinting
         /// <summary>Draws the rows that fit; false when the table goes on on the next page.</summary>
         private bool DrawTable(Graphics g, Table table, RectangleF area, float top, ref float y)
         {
-            Font font = TextStyle.Normal.Font;
+            if (table.PercentWidth > 0)
+            {
+                float total = 0;
+                foreach (Column c in table.Columns)
+                    total += c.Width;
+                foreach (Column c in table.Columns)
+                    c.Width = c.Width / total * area.Width * table.PercentWidth / 100f;
+                table.PercentWidth = 0;
+            }
+            Font font = TextStyle.TableRow.Font;
             bool first = y <= top;
             if (table.ShowHeader)
-                y = DrawRow(g, table, area, y, c => c.Header, TextStyle.TableHeader.Font);
+                y = DrawRow(g, table, area, y, c => c.Header, TextStyle.TableHeader);
             for (; _row < table.View.Count; _row++)
             {
                 DataRowView row = table.View[_row];
                 float height = RowHeight(g, table, c => Convert.ToString(row[c.Field]), font);
                 if (y + height > area.Bottom && !first)
                     return false;
-                y = DrawRow(g, table, area, y, c => Convert.ToString(row[c.Field]), font);
+                y = DrawRow(g, table, area, y, c => Convert.ToString(row[c.Field]), TextStyle.TableRow);
                 first = false;
             }
             y += font.GetHeight(g);
@@ -107,13 +117,16 @@ namespace ReportPrinting
             return height;
         }
 
-        private static float DrawRow(Graphics g, Table table, RectangleF area, float y, Func<Column, string> text, Font font)
+        private static float DrawRow(Graphics g, Table table, RectangleF area, float y, Func<Column, string> text, TextStyle style)
         {
+            Font font = style.Font;
             float height = RowHeight(g, table, text, font);
             float x = area.Left;
             foreach (Column c in table.Columns)
             {
-                g.DrawString(text(c), font, Brushes.Black, new RectangleF(x, y, c.Width, height));
+                if (style.BackgroundBrush != null)
+                    g.FillRectangle(style.BackgroundBrush, x, y, c.Width, height);
+                g.DrawString(text(c), font, style.Brush, new RectangleF(x, y, c.Width, height));
                 x += c.Width;
             }
             return y + height;

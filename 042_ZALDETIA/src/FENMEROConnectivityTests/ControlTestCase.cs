@@ -44,11 +44,11 @@ namespace FENMEROConnectivityTests
             {
                 if (IsTestRunning)
                 {
-                    if (pictureBox1.InvokeRequired)
+                    if (InvokeRequired)
                     {
                         // Invoke blocks the raising thread until the UI thread has shown the
                         // spinner.
-                        pictureBox1.Invoke(new Action(() => { pictureBox1.Visible = true; }));
+                        Invoke(new Action(() => { pictureBox1.Visible = true; }));
                     }
                     else
                     {
@@ -59,9 +59,9 @@ namespace FENMEROConnectivityTests
                 {
                     //If the test is false, we need to take the loading image off the screen
                     //And we need to display the pass/fail text
-                    if (pictureBox1.InvokeRequired)
+                    if (InvokeRequired)
                     {
-                        pictureBox1.Invoke(new Action(() => { pictureBox1.Visible = false; }));
+                        Invoke(new Action(() => { pictureBox1.Visible = false; }));
                     }
                     else
                     {
@@ -70,9 +70,9 @@ namespace FENMEROConnectivityTests
 
                     // Stamping reads m_oICT without a check of its own, so it relies on the null
                     // check above.
-                    if (lnkResult.InvokeRequired)
+                    if (InvokeRequired)
                     {
-                        lnkResult.Invoke(new MethodInvoker(StampResultOnLinkLabel));
+                        Invoke(new MethodInvoker(StampResultOnLinkLabel));
                     }
                     else
                     {
