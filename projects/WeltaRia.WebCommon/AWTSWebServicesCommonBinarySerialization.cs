@@ -4,6 +4,7 @@ namespace WeltaRia.WebCommon
     /// Base of the types that save themselves as binary data: each writes and reads its own
     /// fields; standing alone it gets its own stream, inside a list it shares the list's.
     /// </summary>
+    [System.Serializable]
     public abstract class AWTSWebServicesCommonBinarySerialization
     {
         protected abstract byte[] GetBinarySerialization(SerializationWriter writer, bool CalledFromParent);
