@@ -162,5 +162,58 @@ namespace ZALDETIA.Autoloader.Tests
             Assert.Contains(requests, r => r.Contains("<GetServerManifestForUser") && r.Contains("<userID>11111111-2222-3333-4444-555555555555</userID>"));
             Assert.False(File.Exists(Path.Combine(m_sRoot, "AutoloaderManifest.xml")));
         }
+
+        [Fact]
+        public void Run_SignedIn_DownloadsTheOutOfDateFileIntoTemp_AndReportsUpdated()
+        {
+            int port = FreePort();
+            Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
+            WriteConfig(port, " GlobalCacheLocation=\"" + Path.Combine(m_sRoot, "cache") + "\"");
+            foreach (string file in new[] { "BlankBraberen.sdf", "DBSchemaUpdater.xml" })
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, file), Path.Combine(m_sRoot, file));
+            byte[] content = Encoding.ASCII.GetBytes("new content");
+            File.WriteAllBytes(Path.Combine(m_sRoot, "a.txt"), content);
+            string version = new AutoloaderLib.AutoloaderLib(m_sRoot).GenerateHashValue(Path.Combine(m_sRoot, "a.txt"));
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            // The Braberen application's manifest says whether the files come zipped; a.txt is one zlib chunk (zip 1).
+            ApplicationList applications = new ApplicationList();
+            applications.Add(new clsApplication { ID = Guid.NewGuid(), Name = "Braberen", InstallName = "a.txt", BasePath = "\\Client",
+                ManifestFile = "<ZALDETIAManifest version=\"1.0\" zipped=\"True\"><Files><file name=\"\\a.txt\" version=\""
+                    + version + "\" filesize=\"11\" filechunk=\"1\" zip=\"1\" /></Files></ZALDETIAManifest>" });
+            List<string> requests = new List<string>();
+            // Signs in, hands out the manifest and the file's zlib chunk; every other call finds nothing.
+            HttpListener listener = StartServer(port, requests, body =>
+            {
+                if (body.Contains("AuthenticateUserSimple"))
+                    return "<AuthenticateUserSimpleResponse xmlns=\"http://tempuri.org/\"><AuthenticateUserSimpleResult>true</AuthenticateUserSimpleResult><userID>11111111-2222-3333-4444-555555555555</userID><sessionID>S1</sessionID></AuthenticateUserSimpleResponse>";
+                if (body.Contains("IsLoggedInRemotely"))
+                    return "<IsLoggedInRemotelyResponse xmlns=\"http://tempuri.org/\"><IsLoggedInRemotelyResult>true</IsLoggedInRemotelyResult></IsLoggedInRemotelyResponse>";
+                if (body.Contains("GetServerManifestForUser"))
+                    return "<GetServerManifestForUserResponse xmlns=\"http://tempuri.org/\"><GetServerManifestForUserResult>Success</GetServerManifestForUserResult><xmlApplications>"
+                        + System.Security.SecurityElement.Escape(applications.GetSerialization()) + "</xmlApplications></GetServerManifestForUserResponse>";
+                if (body.Contains("GetApplicationName"))
+                    return "<GetApplicationNameResponse xmlns=\"http://tempuri.org/\"><GetApplicationNameResult>Success</GetApplicationNameResult><applicationName>Braberen</applicationName></GetApplicationNameResponse>";
+                if (body.Contains("GetFileChunkNCompress"))
+                    return "<GetFileChunkNCompressResponse xmlns=\"http://tempuri.org/\"><GetFileChunkNCompressResult>"
+                        + Convert.ToBase64String(Ionic.Zlib.ZlibStream.CompressBuffer(content)) + "</GetFileChunkNCompressResult></GetFileChunkNCompressResponse>";
+                if (body.Contains("GetReportingDBVersionAndPKVendors"))
+                    return "<GetReportingDBVersionAndPKVendorsResponse xmlns=\"http://tempuri.org/\"><reportingReturnCode>Failed</reportingReturnCode><vendorReturnCode>Failed</vendorReturnCode></GetReportingDBVersionAndPKVendorsResponse>";
+                string method = System.Text.RegularExpressions.Regex.Match(body, "<soap:Body><(\\w+)").Groups[1].Value;
+                return "<" + method + "Response xmlns=\"http://tempuri.org/\"><" + method + "Result>SystemError</" + method + "Result></" + method + "Response>";
+            });
+            int result;
+            try
+            {
+                result = new Autoloader(m_sRoot, new[] { "jdoe", "secret", "BC", "1", "skipuserinteractionui" }).Run();
+            }
+            finally
+            {
+                listener.Close();
+            }
+            Assert.Equal((int)AutoLoaderCheckExistingRegistryReturnCode.Success, result);
+            Assert.Contains(requests, r => r.Contains("<GetFileChunkNCompress") && r.Contains("<fileName>\\Client\\a.txt</fileName>") && r.Contains("<index>1</index>"));
+            Assert.Equal("new content", File.ReadAllText(Path.Combine(m_sRoot, "Temp", "a.txt")));
+            Assert.Contains("<File name=\"\\a.txt\" basepath=\"\\Client\" status=\"closed\"", File.ReadAllText(Path.Combine(m_sRoot, "AutoloaderManifest.xml")));
+        }
     }
 }
