@@ -13,6 +13,15 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         public ArrayList oPrimes = new ArrayList();
         public RectangleF Limits = RectangleF.Empty;
 
+        public LayerContainer()
+        {
+        }
+
+        public LayerContainer(string LayerName)
+        {
+            sLayerName = LayerName;
+        }
+
         public void AddPrime(IDrawItems Prime)
         {
             RectangleF bounds = Prime.GetThisPrimeBounds();

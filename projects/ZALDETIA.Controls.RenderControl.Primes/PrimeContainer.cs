@@ -21,6 +21,13 @@ namespace ZALDETIA.Controls.RenderControl.Primes
             oLayers.Add(Layer);
         }
 
+        /// <summary>Empties the drawing: its primitives and its layers.</summary>
+        public void ClearPrimes()
+        {
+            oPrimes.Clear();
+            oLayers.Clear();
+        }
+
         public RectangleF Limits
         {
             get

@@ -1,0 +1,8 @@
+Namespace Global.WeltaRia
+
+    Public Class GlassList
+        Inherits List(Of Glass)
+
+    End Class
+
+End Namespace
