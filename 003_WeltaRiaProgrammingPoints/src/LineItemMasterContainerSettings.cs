@@ -1,12 +1,7 @@
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.ApplicationConfigurationObject;
 using ZALDETIA.User;
-using ZALDETIA.Windows;
-using ZALDETIA.ResourceScheduling;
 using TormeVex;
-using ZALDETIA.AdvancedListControl;
 using TormeVex.Quotation;
-using TormeVex.CustomUI;
 namespace WeltaRia.ProgrammingPoints
 {
     /// <summary>

@@ -1,5 +1,4 @@
 using ZALDETIA.ApplicationObject;
-using TormeVex.ComponentBase;
 using TormeVex.Quotation;
 
 namespace WeltaRia.ProgrammingPoints

@@ -1,0 +1,6 @@
+using System.Collections.Generic;
+
+namespace TormeVex.Quotation
+{
+    public class LineItemMasterList : List<clsLineItemMaster> { }
+}

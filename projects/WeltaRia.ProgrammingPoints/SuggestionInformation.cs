@@ -1,0 +1,7 @@
+namespace WeltaRia.ProgrammingPoints
+{
+    /// <summary>The suggestion whose action a SuggestionTriggeredAction hook carries out.</summary>
+    public class SuggestionInformation
+    {
+    }
+}
