@@ -24,6 +24,8 @@ namespace PrineDex
         {
             m_alParentTasks = new List<int>();
             m_alChildTasks = new List<int>();
+            this.ParentLinks = new TormeVex.QuoteWFLinkList();
+            this.ChildLinks = new TormeVex.QuoteWFLinkList();
             this.CustomFields = new Dictionary<string, string>();
         }
 
@@ -195,7 +197,7 @@ namespace PrineDex
         #region Parent/Child Items
 
         /// <summary>
-        /// These links have private setters that nothing here assigns, and they are not data
+        /// These links are created empty in the constructor and filled in place. They are not data
         /// members, so they are unset after deserialization.
         /// </summary>
         public TormeVex.QuoteWFLinkList ParentLinks { get; private set; }

@@ -1,5 +1,4 @@
 using CommonLibrary;
-using CommonLibrary.WebComponents;
 using System;
 using System.Linq;
 using System.Collections.Generic;

@@ -1,4 +1,3 @@
-using CommonLibrary.WebComponents;
 using System.Collections.Generic;
 
 namespace PrineDex

@@ -109,7 +109,7 @@ namespace PrineDex
             {
                 if (!TerminalServer.IsTerminalSession())
                 {
-                    WorkflowTaskPreferencePath = Path.Combine(Application.StartupPath + @"\", workflowTaskPreferenceFile);
+                    WorkflowTaskPreferencePath = Path.Combine(Application.StartupPath, workflowTaskPreferenceFile);
                 }
                 else
                 {

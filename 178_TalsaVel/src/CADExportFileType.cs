@@ -3,9 +3,6 @@ using TormeVex;
 using TormeVex.Quotation;
 
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.Reporting;
-
-using ZALDETIA.Reporting.DataSource;
 
 namespace TalsaVel
 {
@@ -16,6 +13,7 @@ namespace TalsaVel
     {
         DXF = 0,
         PDF = 1,
-        PDFWithBorder = 2
+        PDFWithBorder = 2,
+        StudioPDF = 3
     }
 }

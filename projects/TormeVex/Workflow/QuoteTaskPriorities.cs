@@ -1,0 +1,10 @@
+namespace TormeVex
+{
+    /// <summary>The priority of a workflow task on a quote, lowest first.</summary>
+    public enum QuoteTaskPriorities
+    {
+        Low,
+        Medium,
+        High
+    }
+}
