@@ -253,7 +253,7 @@ namespace ZALDETIA.ApplicationConfiguration
             ClearConfig();
 
             // Load the translated strings from the localization folder of the culture.
-            DirectoryInfo oDirectoryInfo = new DirectoryInfo("Localizations\\" + culture);
+            DirectoryInfo oDirectoryInfo = new DirectoryInfo(Path.Combine("Localizations", culture));
             // A missing culture folder is not an error; the object is simply left with every
             // string empty.
             if (oDirectoryInfo.Exists == true)

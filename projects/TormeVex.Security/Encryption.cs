@@ -61,6 +61,130 @@ namespace TormeVex.Security
             return Encoding.UTF8.GetString(Transform(false, Convert.FromBase64String(encrypted)));
         }
 
+        /// <summary>
+        /// The settings of config files: every attribute of every element, by its name, read with
+        /// an XmlTextReader from the encrypted files (decrypted) and then from the plain ones, so a
+        /// plain (IP) file overrides what an encrypted one sets, and a later file an earlier one.
+        /// The attributes of elements named Global go to globalSettings instead.
+        /// </summary>
+        public void DecryptAndUpdateIPWithXmlTextReader(System.Collections.Generic.List<FileInfo> unencryptedFiles, System.Collections.Generic.List<FileInfo> encryptedFiles,
+            out System.Collections.Generic.Dictionary<string, string> settings, out System.Collections.Generic.Dictionary<string, string> globalSettings)
+        {
+            settings = new System.Collections.Generic.Dictionary<string, string>();
+            globalSettings = new System.Collections.Generic.Dictionary<string, string>();
+            foreach (FileInfo file in encryptedFiles)
+            {
+                ReadSettings(Decrypt(file.FullName), settings, globalSettings);
+            }
+            foreach (FileInfo file in unencryptedFiles)
+            {
+                ReadSettings(File.ReadAllText(file.FullName), settings, globalSettings);
+            }
+        }
+
+        /// <summary>
+        /// The config files named prefix + ... + extension (pktools.config.enc, pktools2.config.enc,
+        /// pktoolsIP.config...), shortest name first, then by name, so an override comes after its base.
+        /// </summary>
+        public static System.Collections.Generic.List<FileInfo> GetOrderedConfigFiles(FileInfo[] files, string prefix, string extension)
+        {
+            return GetOrderedConfigFiles(files, prefix, extension, false);
+        }
+
+        /// <summary>
+        /// As above; localized files (prefix.culture + extension, e.g. pktools.fr-CA.config.enc) are
+        /// taken only when localized is true, and only they then.
+        /// </summary>
+        public static System.Collections.Generic.List<FileInfo> GetOrderedConfigFiles(FileInfo[] files, string prefix, string extension, bool localized)
+        {
+            System.Collections.Generic.List<FileInfo> result = new System.Collections.Generic.List<FileInfo>();
+            foreach (FileInfo file in files)
+            {
+                string name = file.Name;
+                if (name.Length < prefix.Length + extension.Length
+                    || !name.StartsWith(prefix, StringComparison.OrdinalIgnoreCase)
+                    || !name.EndsWith(extension, StringComparison.OrdinalIgnoreCase))
+                    continue;
+                string middle = name.Substring(prefix.Length, name.Length - prefix.Length - extension.Length);
+                if (middle.StartsWith(".") != localized || (!localized && middle.Length > 0 && !char.IsDigit(middle[0])))
+                    continue;
+                result.Add(file);
+            }
+            result.Sort((a, b) => a.Name.Length != b.Name.Length ? a.Name.Length.CompareTo(b.Name.Length)
+                : string.Compare(a.Name, b.Name, StringComparison.OrdinalIgnoreCase));
+            return result;
+        }
+
+        /// <summary>The text of the encrypted files merged, as DecryptAndUpdateIP with no plain files.</summary>
+        public string Decrypt(System.Collections.Generic.List<FileInfo> encryptedFiles)
+        {
+            return DecryptAndUpdateIP(encryptedFiles, new System.Collections.Generic.List<FileInfo>());
+        }
+
+        /// <summary>
+        /// One config XML: the first encrypted file (decrypted), then each later encrypted file and
+        /// each plain (IP) file in order, whose elements' attributes replace the attributes of that
+        /// name in the config, or are added as a config element where none has it.
+        /// </summary>
+        public string DecryptAndUpdateIP(System.Collections.Generic.List<FileInfo> encryptedFiles, System.Collections.Generic.List<FileInfo> ipFiles)
+        {
+            System.Xml.XmlDocument config = new System.Xml.XmlDocument();
+            config.LoadXml(Decrypt(encryptedFiles[0].FullName));
+            System.Collections.Generic.List<string> overrides = new System.Collections.Generic.List<string>();
+            for (int i = 1; i < encryptedFiles.Count; i++)
+                overrides.Add(Decrypt(encryptedFiles[i].FullName));
+            foreach (FileInfo file in ipFiles)
+                overrides.Add(File.ReadAllText(file.FullName));
+            foreach (string xml in overrides)
+            {
+                System.Xml.XmlDocument ip = new System.Xml.XmlDocument();
+                ip.LoadXml(xml);
+                foreach (System.Xml.XmlNode node in ip.DocumentElement.ChildNodes)
+                {
+                    if (node.Attributes == null)
+                        continue;
+                    foreach (System.Xml.XmlAttribute attribute in node.Attributes)
+                    {
+                        bool found = false;
+                        foreach (System.Xml.XmlNode target in config.DocumentElement.ChildNodes)
+                        {
+                            System.Xml.XmlAttribute existing = target.Attributes == null ? null : target.Attributes[attribute.Name];
+                            if (existing != null)
+                            {
+                                existing.Value = attribute.Value;
+                                found = true;
+                            }
+                        }
+                        if (!found)
+                        {
+                            System.Xml.XmlElement added = config.CreateElement("config");
+                            added.SetAttribute(attribute.Name, attribute.Value);
+                            config.DocumentElement.AppendChild(added);
+                        }
+                    }
+                }
+            }
+            return config.OuterXml;
+        }
+
+        private static void ReadSettings(string xml, System.Collections.Generic.Dictionary<string, string> settings, System.Collections.Generic.Dictionary<string, string> globalSettings)
+        {
+            using (System.Xml.XmlTextReader reader = new System.Xml.XmlTextReader(new StringReader(xml)))
+            {
+                while (reader.Read())
+                {
+                    if (reader.NodeType == System.Xml.XmlNodeType.Element)
+                    {
+                        System.Collections.Generic.Dictionary<string, string> target = reader.Name == "Global" ? globalSettings : settings;
+                        while (reader.MoveToNextAttribute())
+                        {
+                            target[reader.Name] = reader.Value;
+                        }
+                    }
+                }
+            }
+        }
+
         private byte[] Transform(bool encrypt, byte[] data)
         {
             byte[] b = KeyBytes();

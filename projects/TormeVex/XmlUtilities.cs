@@ -16,6 +16,12 @@ namespace TormeVex
             return node.Attributes[index].Value;
         }
 
+        /// <summary>The value of the node's first attribute (its Value), or an empty string when there is none.</summary>
+        public static string GetAttrValue(XmlNode node)
+        {
+            return GetAttrValue(node, 0);
+        }
+
         public static bool TryParseGuid(string text, out Guid value)
         {
             return Guid.TryParse(text, out value);

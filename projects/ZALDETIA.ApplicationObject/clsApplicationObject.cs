@@ -9,5 +9,8 @@ namespace ZALDETIA.ApplicationObject
     public class clsApplicationObject
     {
         public clsUser User { get; set; }
+
+        /// <summary>The application's settings, read from its configuration files.</summary>
+        public ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration AppConfig { get; set; }
     }
 }

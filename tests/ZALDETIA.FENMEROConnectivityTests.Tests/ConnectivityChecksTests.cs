@@ -1,8 +1,8 @@
 using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Net;
 using System.Net.Sockets;
-using System.Reflection;
 using Xunit;
 using ZALDETIA.FENMEROConnectivityTests.Tests;
 
@@ -20,16 +20,11 @@ namespace ZALDETIA.FENMEROConnectivityTests.Tests.UnitTests
 			listener.Start();
 			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
 			listener.Stop();
-			// The settings ApplicationConfiguration.dll would give, taken into the cache that
-			// TryGetAppConfigSetting reads first.
-			Dictionary<string, object> settings = new Dictionary<string, object>
-			{
-				{ "RemoteServer1", "http://127.0.0.1:" + port + "/" },
-				{ "AutoloaderService", "AutoloaderServices.asmx" },
-				{ "SecureService", "SecureServices.asmx" },
-				{ "WebAuthenticationKey", "key" },
-			};
-			typeof(FENMEROConnectivityTests).GetField("AppConfigCache", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, settings);
+			// TryGetAppConfigSetting reads clsApplicationConfiguration of the ApplicationConfiguration.dll
+			// beside it, whose plain BraberenIP.config points the services at this machine.
+			File.WriteAllText(Path.Combine(Path.GetDirectoryName(typeof(FENMEROConnectivityTests).Assembly.Location), "BraberenIP.config"),
+				"<configuration><servers RemoteServer1=\"http://127.0.0.1:" + port + "/\" AutoloaderService=\"AutoloaderServices.asmx\"" +
+				" SecureService=\"SecureServices.asmx\" WebAuthenticationKey=\"key\" /></configuration>");
 		}
 
 		private static void AssertCannotContact(AConnectivityTest test)
@@ -43,6 +38,19 @@ namespace ZALDETIA.FENMEROConnectivityTests.Tests.UnitTests
 			Assert.Equal((int)FENMEROConnectivityTestErrorCodes.UnableToContactWebService, test.ErrorCode);
 			Assert.False(string.IsNullOrEmpty(test.ResultMessage));
 			Assert.Equal(new[] { true, false }, status);
+		}
+
+		[Fact]
+		public void TryGetAppConfigSetting_ReadsApplicationConfigurationDll()
+		{
+			string sRemoteServer = null, sError;
+			bool bAllowDataCaching = true;
+
+			Assert.True(FENMEROConnectivityTests.TryGetAppConfigSetting<string>("RemoteServer1", ref sRemoteServer, out sError), sError);
+			Assert.StartsWith("http://127.0.0.1:", sRemoteServer);
+			Assert.True(FENMEROConnectivityTests.TryGetAppConfigSetting<bool>("AllowDataCaching", ref bAllowDataCaching, out sError));
+			Assert.False(bAllowDataCaching);
+			Assert.False(FENMEROConnectivityTests.TryGetAppConfigSetting<string>("NoSuchSetting", ref sRemoteServer, out sError));
 		}
 
 		[Fact]

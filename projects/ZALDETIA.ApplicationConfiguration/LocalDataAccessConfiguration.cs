@@ -1,6 +1,9 @@
 namespace ZALDETIA.ApplicationConfiguration
 {
-    /// <summary>The application settings the local data access reads.</summary>
+    /// <summary>
+    /// The application settings the local data access reads (030's clsDataAccess m_oAppConfig).
+    /// clsApplicationConfiguration is one, read from the configuration files.
+    /// </summary>
     public class LocalDataAccessConfiguration
     {
         /// <summary>Projects are kept per opportunity rather than per quote.</summary>

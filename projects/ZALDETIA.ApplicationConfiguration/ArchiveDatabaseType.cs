@@ -1,0 +1,11 @@
+namespace ZALDETIA.ApplicationConfiguration
+{
+    /// <summary>The archive data an ArchiveConfiguraton connection string is asked for.</summary>
+    public enum ArchiveDatabaseType
+    {
+        BrabeRen,
+        CalnoVio,
+        TrackPoint,
+        FENMERO
+    }
+}

@@ -1,0 +1,166 @@
+using System;
+using System.IO;
+using System.Xml;
+using TormeVex;
+using TormeVex.Security;
+
+namespace ZALDETIA.ApplicationConfiguration
+{
+    /// <summary>
+    /// The application's settings (the app object's AppConfig), read from the configuration files
+    /// beside this assembly: Braberen.config.enc, encrypted with TormeVex.Security's Encryption,
+    /// then the plain BraberenIP.config, whose values (the server addresses of this install)
+    /// override it. Every attribute of an element is a setting by its name; the sections
+    /// TouchTimeConfiguration, ResourceSchedulingConfiguration and QuoteNotes (one element a note,
+    /// named Note1 to Note6) are read by their own classes. A setting that no file gives keeps its
+    /// default: empty, false or 0. Only the members the built files call are here.
+    /// </summary>
+    public class clsApplicationConfiguration : LocalDataAccessConfiguration
+    {
+        public const string ConfigFileName = "Braberen.config.enc";
+        public const string IPConfigFileName = "BraberenIP.config";
+
+        public clsApplicationConfiguration()
+        {
+            ApplicationName = string.Empty;
+            RemoteServer1 = string.Empty;
+            SecureService = string.Empty;
+            AutoloaderService = string.Empty;
+            WebAuthenticationKey = string.Empty;
+            ResourceSchedulingConfiguration = new ResourceSchedulingConfiguration();
+            QuoteNoteConfigs = new QuoteNoteConfigList(6);
+
+            string sFolder = Path.GetDirectoryName(typeof(clsApplicationConfiguration).Assembly.Location);
+            string sFile = Path.Combine(sFolder, ConfigFileName);
+            if (File.Exists(sFile))
+            {
+                LoadXml(new Encryption().Decrypt(sFile));
+            }
+            sFile = Path.Combine(sFolder, IPConfigFileName);
+            if (File.Exists(sFile))
+            {
+                LoadXml(File.ReadAllText(sFile));
+            }
+        }
+
+        #region Properties
+        public string ApplicationName { get; private set; }
+        public string RemoteServer1 { get; private set; }
+        public string SecureService { get; private set; }
+        public string AutoloaderService { get; private set; }
+        public string WebAuthenticationKey { get; private set; }
+        public bool DisableConnectivityTestPrompt { get; private set; }
+        public bool AllowDataCaching { get; private set; }
+        public bool DealerSystem { get; private set; }
+        public bool UseLineLevelInstallation { get; private set; }
+        public bool EnableRetentionAndHeldItems { get; private set; }
+        public bool ServiceShowProductCode { get; private set; }
+        public bool ResourceSchedulingReturnsAvailable { get; private set; }
+        public int ResourceSchedulingDescriptionToolTipLength { get; private set; }
+        public bool UpdateShipDatesOnAppointmentConfirm { get; private set; }
+        public bool UseWorkCalendar { get; private set; }
+        public bool EnableWFQ { get; private set; }
+
+        /// <summary>Null unless the configuration has a TouchTimeConfiguration section.</summary>
+        public TouchTimeConfiguration TouchTimeConfiguration { get; private set; }
+        public ResourceSchedulingConfiguration ResourceSchedulingConfiguration { get; private set; }
+        public QuoteNoteConfigList QuoteNoteConfigs { get; private set; }
+        #endregion
+
+        private void LoadXml(string sXML)
+        {
+            XmlDocument oDocument = new XmlDocument();
+            oDocument.LoadXml(sXML);
+            ProcessTree(oDocument.DocumentElement);
+        }
+
+        private void ProcessTree(XmlNode node)
+        {
+            switch (node.Name)
+            {
+                case "TouchTimeConfiguration":
+                    TouchTimeConfiguration = TouchTimeConfiguration ?? new TouchTimeConfiguration();
+                    TouchTimeConfiguration.LoadConfiguration(node);
+                    return;
+                case "ResourceSchedulingConfiguration":
+                    ResourceSchedulingConfiguration.LoadConfiguration(node);
+                    return;
+                case "QuoteNotes":
+                    foreach (XmlNode oNote in node.ChildNodes)
+                    {
+                        NoteTypes eNoteType;
+                        if (oNote.NodeType == XmlNodeType.Element && Enum.TryParse(oNote.Name, out eNoteType))
+                        {
+                            LoadQuoteNote(QuoteNoteConfigs.Find(oConfig => oConfig.NoteType == eNoteType), oNote);
+                        }
+                    }
+                    return;
+            }
+
+            if (node.Attributes != null)
+            {
+                foreach (XmlAttribute oAttribute in node.Attributes)
+                {
+                    ProcessStandardConfigurationSetting(oAttribute.Name, oAttribute.Value);
+                }
+            }
+            foreach (XmlNode oChild in node.ChildNodes)
+            {
+                ProcessTree(oChild);
+            }
+        }
+
+        private static void LoadQuoteNote(QuoteNoteConfiguration oConfig, XmlNode node)
+        {
+            foreach (XmlAttribute oAttribute in node.Attributes)
+            {
+                switch (oAttribute.Name)
+                {
+                    case "Name": oConfig.Name = oAttribute.Value; break;
+                    case "Visibility": oConfig.Visibility = (QuoteNoteVisibility)Enum.Parse(typeof(QuoteNoteVisibility), oAttribute.Value); break;
+                    case "EditSecurityName": oConfig.EditSecurityName = oAttribute.Value; break;
+                    case "MaxCharactersForGeneralNotes": oConfig.MaxCharactersForGeneralNotes = int.Parse(oAttribute.Value); break;
+                    case "MaxCharactersForLineItemNotes": oConfig.MaxCharactersForLineItemNotes = int.Parse(oAttribute.Value); break;
+                    case "VisibleInTouchQuote": oConfig.VisibleInTouchQuote = bool.Parse(oAttribute.Value); break;
+                }
+            }
+        }
+
+        /// <summary>
+        /// Matching is exact; unknown names are ignored. A flag whose text is not True or False
+        /// reads as false.
+        /// </summary>
+        private void ProcessStandardConfigurationSetting(string Name, string sValue)
+        {
+            bool bValue;
+            bool.TryParse(sValue, out bValue);
+            switch (Name)
+            {
+                case "ApplicationName": ApplicationName = sValue; break;
+                case "RemoteServer1": RemoteServer1 = sValue; break;
+                case "SecureService": SecureService = sValue; break;
+                case "AutoloaderService": AutoloaderService = sValue; break;
+                case "WebAuthenticationKey": WebAuthenticationKey = sValue; break;
+                case "DisableConnectivityTestPrompt": DisableConnectivityTestPrompt = bValue; break;
+                case "AllowDataCaching": AllowDataCaching = bValue; break;
+                case "DealerSystem": DealerSystem = bValue; break;
+                case "UseLineLevelInstallation": UseLineLevelInstallation = bValue; break;
+                case "EnableRetentionAndHeldItems": EnableRetentionAndHeldItems = bValue; break;
+                case "ServiceShowProductCode": ServiceShowProductCode = bValue; break;
+                case "ResourceSchedulingReturnsAvailable": ResourceSchedulingReturnsAvailable = bValue; break;
+                case "ResourceSchedulingDescriptionToolTipLength":
+                    int iValue;
+                    if (int.TryParse(sValue, out iValue))
+                    {
+                        ResourceSchedulingDescriptionToolTipLength = iValue;
+                    }
+                    break;
+                case "UpdateShipDatesOnAppointmentConfirm": UpdateShipDatesOnAppointmentConfirm = bValue; break;
+                case "UseWorkCalendar": UseWorkCalendar = bValue; break;
+                case "EnableWFQ": EnableWFQ = bValue; break;
+                case "ProjectLevelDataForOpportunities": ProjectLevelDataForOpportunities = bValue; break;
+                case "ShowPromotionalCustomerPricing": ShowPromotionalCustomerPricing = bValue; break;
+            }
+        }
+    }
+}
