@@ -3,7 +3,9 @@ using System.Data.SqlClient;
 using System.Collections.Generic;
 
 using TormeVex;
+using TormeVex.BLL;
 using TormeVex.Scheduling;
+using TormeVex.DataConnection;
 
 namespace WeltaRia
 {
