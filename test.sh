@@ -7,7 +7,7 @@ dotnet build Enterprise.slnx -m -nologo -v q -clp:ErrorsOnly || { echo "0 passed
 dlls=$(ls tests/*/bin/Debug/*.Tests.dll 2>/dev/null)
 [ -n "$dlls" ] || { echo "no test assemblies"; exit 1; }
 mkdir -p TestResults
-xvfb-run -a mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe $dlls -nologo -noshadow -xml TestResults/xunit.xml
+xvfb-run -a mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe $dlls -nologo -noshadow -parallel none -xml TestResults/xunit.xml
 rc=$?
 python3 - <<'PY'
 import xml.etree.ElementTree as ET
