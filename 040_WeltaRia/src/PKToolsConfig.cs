@@ -7,6 +7,7 @@ using ZALDETIA.ApplicationConfiguration;
 using TormeVex.TerminalServer;
 using System.Data.SqlClient;
 using TormeVex.Security;
+using Brands = TormeVex.Brands;
 
 namespace WeltaRia
 {
@@ -24,6 +25,11 @@ namespace WeltaRia
             Editor = 2,
             BOMGenerator = 3,
             CreateLocal = 4,
+            PKAutomation = 5,
+            ParadigmPlus = 6,
+            BUSINESS_LOGIC = 7,
+            PKTestHarness = TestHarness,
+            BomGenerator = BOMGenerator,
         }
 
         #region private variables

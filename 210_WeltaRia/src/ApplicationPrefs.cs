@@ -108,11 +108,11 @@ namespace WeltaRia
         public ApplicationPrefs(string rootDir)
         {
             m_sRootDir = rootDir;
-            // Keeps everything before the last backslash, so the preferences file sits in the
-            // folder that contains rootDir. A rootDir with no backslash makes LastIndexOf return
-            // -1 and Substring throw, so the caller must pass a path with at least one backslash.
-            m_sRootDir = m_sRootDir.Substring(0, m_sRootDir.LastIndexOf("\\"));
-            m_sFullPath = m_sRootDir + "\\" + FILENAME;
+            // Keeps everything before the last directory separator, so the preferences file sits in the
+            // folder that contains rootDir. A rootDir with no separator makes LastIndexOf return
+            // -1 and Substring throw, so the caller must pass a path with at least one separator.
+            m_sRootDir = m_sRootDir.Substring(0, m_sRootDir.LastIndexOf(System.IO.Path.DirectorySeparatorChar));
+            m_sFullPath = System.IO.Path.Combine(m_sRootDir, FILENAME);
             m_szDEC = new Size(0, 0);
             m_szWrap = new Size(0, 0);
             m_nDECVSplitPos = 0;

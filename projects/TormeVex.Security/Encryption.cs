@@ -92,8 +92,8 @@ namespace TormeVex.Security
         }
 
         /// <summary>
-        /// As above; localized files (prefix.culture + extension, e.g. pktools.fr-CA.config.enc) are
-        /// taken only when localized is true, and only they then.
+        /// As above; when localized is true, files named for a culture (prefix.culture + extension,
+        /// e.g. pktools.fr-CA.config.enc) are taken too, after the plain ones.
         /// </summary>
         public static System.Collections.Generic.List<FileInfo> GetOrderedConfigFiles(FileInfo[] files, string prefix, string extension, bool localized)
         {
@@ -106,7 +106,7 @@ namespace TormeVex.Security
                     || !name.EndsWith(extension, StringComparison.OrdinalIgnoreCase))
                     continue;
                 string middle = name.Substring(prefix.Length, name.Length - prefix.Length - extension.Length);
-                if (middle.StartsWith(".") != localized || (!localized && middle.Length > 0 && !char.IsDigit(middle[0])))
+                if (middle.Length > 0 && !char.IsDigit(middle[0]) && !(localized && middle[0] == '.'))
                     continue;
                 result.Add(file);
             }

@@ -3,9 +3,7 @@ using System.Data.SqlClient;
 using System.Collections.Generic;
 
 using TormeVex;
-using TormeVex.BLL;
 using TormeVex.Scheduling;
-using TormeVex.DataConnection;
 
 namespace WeltaRia
 {

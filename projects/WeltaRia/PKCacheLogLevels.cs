@@ -1,0 +1,10 @@
+namespace WeltaRia
+{
+    /// <summary>What the PK cache logs (LogPKCacheUsage, stored as its number).</summary>
+    public enum PKCacheLogLevels
+    {
+        None = 0,
+        AssemblyLoading = 1,
+        MRULoading = 2
+    }
+}

@@ -1,0 +1,20 @@
+namespace WeltaRia
+{
+    /// <summary>The kinds of PK library the client loads.</summary>
+    public enum PKDLLTypes
+    {
+        Common,
+        Library,
+        PKLibrary,
+        Window,
+        WindowGroup,
+        WindowSet,
+        GrilleApp,
+        GrilleEngine,
+        GrillePattern,
+        Parametric,
+        Wrap,
+        VBNET,
+        Advantage
+    }
+}

@@ -1,0 +1,9 @@
+namespace WeltaRia
+{
+    /// <summary>How units are put together (the product database's numbering).</summary>
+    public enum ProductConfigurations
+    {
+        Standard,
+        NotApplicable
+    }
+}

@@ -1,0 +1,9 @@
+namespace WeltaRia
+{
+    /// <summary>A tip-to-tip measurement with the name the configuration shows for it.</summary>
+    public class TipToTipTypesWrapper
+    {
+        public TipToTipTypes TipToTipType { get; set; }
+        public string Name { get; set; }
+    }
+}

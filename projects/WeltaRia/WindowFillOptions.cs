@@ -1,0 +1,9 @@
+namespace WeltaRia
+{
+    /// <summary>How a drawing fills a window.</summary>
+    public enum WindowFillOptions
+    {
+        WhiteWithShading,
+        ColorBothSidesDouble
+    }
+}
