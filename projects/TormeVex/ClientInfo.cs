@@ -1,10 +1,22 @@
+using System;
 using System.Xml;
+using TormeVex.NameValue;
 
 namespace TormeVex
 {
     /// <summary>The client a configurator works for, written as one clientinfo element.</summary>
     public class ClientInfo
     {
+        public Guid ClientID { get; set; }
+        public string IntegrationID { get; set; }
+        public string IntegrationID2 { get; set; }
+
+        /// <summary>The client groupings the client belongs to.</summary>
+        public System.Collections.Generic.List<ClientGrouping> Groupings { get; set; }
+
+        /// <summary>The client's parent clients.</summary>
+        public NameGUIDList ParentClientIDs { get; set; } = new NameGUIDList();
+
         public void GetSerialization(XmlWriter myXmlTextWriter)
         {
             myXmlTextWriter.WriteStartElement("clientinfo");

@@ -1,4 +1,6 @@
 using System;
+using System.Collections.Generic;
+using System.Linq;
 
 namespace TormeVex
 {
@@ -26,6 +28,67 @@ namespace TormeVex
         public static string GetDoesColumnExistAsBitQueryText(string Schema, string Table, string Column)
         {
             return "CASE WHEN COL_LENGTH('" + Schema + "." + Table + "', '" + Column + "') IS NULL THEN 0 ELSE 1 END";
+        }
+
+        /// <summary>The text with each single quote doubled, to stand inside a SQL string literal.</summary>
+        public static string MakeSQLStatementSafeQuotesAllowed(string Text)
+        {
+            return Text == null ? string.Empty : Text.Replace("'", "''");
+        }
+
+        /// <summary>Whether the search text holds a wildcard (* or %), so it needs LIKE rather than =.</summary>
+        public static bool NeedsLikeClause(string SearchText)
+        {
+            return SearchText != null && SearchText.IndexOfAny(new[] { '*', '%' }) >= 0;
+        }
+
+        /// <summary>The search text with the user's * wildcard turned into SQL's %.</summary>
+        public static string MakeSQLStatementForWildCardSearch(string SearchText)
+        {
+            return SearchText == null ? string.Empty : SearchText.Replace('*', '%');
+        }
+
+        /// <summary>
+        /// A full-text CONTAINS condition on the column that every word of the search text starts a
+        /// word of ("red door" gives CONTAINS(col, '"red*" AND "door*"')).
+        /// </summary>
+        public static string MakeSQLStatementForFullTextWildCardSearch(string SearchText, string Column)
+        {
+            List<string> words = new List<string>();
+            foreach (string word in (SearchText ?? string.Empty).Split((char[])null, StringSplitOptions.RemoveEmptyEntries))
+            {
+                string term = word.Replace("\"", string.Empty).Replace("*", string.Empty).Replace("'", "''");
+                if (term.Length > 0)
+                {
+                    words.Add("\"" + term + "*\"");
+                }
+            }
+            return "CONTAINS(" + Column + ", '" + string.Join(" AND ", words) + "')";
+        }
+
+        /// <summary>An IN clause of the numbers ("IN (1,2)"); an empty list gives "IN (NULL)", which matches nothing.</summary>
+        public static string BuildInStatement(IEnumerable<int> Values)
+        {
+            return BuildInStatement(Values.Select(nValue => nValue.ToString()));
+        }
+
+        /// <summary>An IN clause of the GUIDs as quoted literals; an empty list matches nothing.</summary>
+        public static string BuildInStatement(IEnumerable<Guid> Values)
+        {
+            return BuildInStatement(Values.Select(guidValue => "'" + guidValue.ToString() + "'"));
+        }
+
+        private static string BuildInStatement(IEnumerable<string> Literals)
+        {
+            string sList = string.Join(",", Literals);
+            return "IN (" + (sList.Length > 0 ? sList : "NULL") + ")";
+        }
+
+        /// <summary>The earliest date a SQL Server smalldatetime holds (1 January 1900); a date not
+        /// after it stands for no date.</summary>
+        public static DateTime GetMinSmallDateTime()
+        {
+            return new DateTime(1900, 1, 1);
         }
     }
 }

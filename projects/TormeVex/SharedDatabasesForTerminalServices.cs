@@ -7,6 +7,7 @@ namespace TormeVex
     public enum SharedDatabasesForTerminalServices
     {
         None = 0,
-        PK = 1
+        PK = 1,
+        OperatingFolder = 2
     }
 }

@@ -7,5 +7,22 @@ namespace WeltaRia.ProgrammingPoints
     /// </summary>
     public abstract class AProgrammingPoints
     {
+        /// <summary>
+        /// Lets the customer show another text for a price. Returns true when it set
+        /// OveriddenPriceToDisplay; by default the intended price is shown.
+        /// </summary>
+        public virtual bool OverridePricingDisplay(PricingDisplayControlParameters parameters)
+        {
+            return false;
+        }
+
+        /// <summary>
+        /// Lets the customer describe a line's promotions. Returns true when it set
+        /// PromotionDescription; by default no promotion text is shown.
+        /// </summary>
+        public virtual bool TranslateCustomerPromotionText(CustomerPromotionsInfoParam parameters)
+        {
+            return false;
+        }
     }
 }

@@ -60,6 +60,10 @@ namespace ZALDETIA.ApplicationConfiguration
         public bool UpdateShipDatesOnAppointmentConfirm { get; private set; }
         public bool UseWorkCalendar { get; private set; }
         public bool EnableWFQ { get; private set; }
+        public string TerminalServerDatabaseDirectory { get; private set; }
+        public bool UseSharedAppFolderForTerminalServices { get; private set; }
+        public SharedDatabasesForTerminalServices SharedDatabasesForTerminalServices { get; private set; }
+        public int TerminalServicesSharedPKDatabaseMinimumPKVersion { get; private set; }
 
         /// <summary>Null unless the configuration has a TouchTimeConfiguration section.</summary>
         public TouchTimeConfiguration TouchTimeConfiguration { get; private set; }
@@ -158,6 +162,22 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "UpdateShipDatesOnAppointmentConfirm": UpdateShipDatesOnAppointmentConfirm = bValue; break;
                 case "UseWorkCalendar": UseWorkCalendar = bValue; break;
                 case "EnableWFQ": EnableWFQ = bValue; break;
+                case "TerminalServerDatabaseDirectory": TerminalServerDatabaseDirectory = sValue; break;
+                case "UseSharedAppFolderForTerminalServices": UseSharedAppFolderForTerminalServices = bValue; break;
+                case "SharedDatabasesForTerminalServices":
+                    SharedDatabasesForTerminalServices eShared;
+                    if (Enum.TryParse(sValue, out eShared))
+                    {
+                        SharedDatabasesForTerminalServices = eShared;
+                    }
+                    break;
+                case "TerminalServicesSharedPKDatabaseMinimumPKVersion":
+                    int iMinimumPKVersion;
+                    if (int.TryParse(sValue, out iMinimumPKVersion))
+                    {
+                        TerminalServicesSharedPKDatabaseMinimumPKVersion = iMinimumPKVersion;
+                    }
+                    break;
                 case "ProjectLevelDataForOpportunities": ProjectLevelDataForOpportunities = bValue; break;
                 case "ShowPromotionalCustomerPricing": ShowPromotionalCustomerPricing = bValue; break;
             }

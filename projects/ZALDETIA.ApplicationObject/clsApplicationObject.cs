@@ -12,5 +12,8 @@ namespace ZALDETIA.ApplicationObject
 
         /// <summary>The application's settings, read from its configuration files.</summary>
         public ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration AppConfig { get; set; }
+
+        /// <summary>The folder the application runs from.</summary>
+        public string AppPath { get; set; } = System.AppDomain.CurrentDomain.BaseDirectory;
     }
 }

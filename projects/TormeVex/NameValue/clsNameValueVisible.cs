@@ -16,6 +16,8 @@ namespace TormeVex.NameValue
 
         public clsNameValueVisible() : this(string.Empty, "0", true, false, false) { }
 
+        public clsNameValueVisible(string Name, string Value, bool Visible) : this(Name, Value, Visible, false, false) { }
+
         public clsNameValueVisible(string Name, string Value, bool Visible, bool Custom, bool Override)
         {
             this.Name = Name;

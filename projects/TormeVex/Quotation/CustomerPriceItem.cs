@@ -5,5 +5,11 @@ namespace TormeVex.Quotation
     {
         public string ItemName { get; set; }
         public double Price { get; set; }
+
+        /// <summary>How a tiered promotion's discount grows with the quantity.</summary>
+        public enum TieredDiscountTypes
+        {
+            Scaled
+        }
     }
 }

@@ -23,5 +23,12 @@ namespace TormeVex.Quotation
         public string[] ExtraFields { get; } = new string[2];
 
         public List<clsLineItem> LineItems { get; } = new List<clsLineItem>();
+
+        public LineItemSourceType LineItemSourceType { get; set; }
+        public bool QuantityCanHaveDecimal { get; set; }
+        public Installable Installable { get; set; }
+
+        /// <summary>Whether the line's custom line item control is expanded.</summary>
+        public bool CustomLineItemControlVisibility { get; set; }
     }
 }

@@ -36,6 +36,17 @@ namespace TormeVex.Quotation
             return LineItems.Count;
         }
 
+        public LineItemSourceType LineItemSourceType { get; set; }
+
+        /// <summary>How many of the line items are shown as child lines under the master.</summary>
+        public int ChildLineVisibleCount { get; private set; }
+
+        /// <summary>Shows all the line items as child lines, or hides them all.</summary>
+        public void SetChildLineItemVisible(bool visible)
+        {
+            ChildLineVisibleCount = visible ? LineItems.Count : 0;
+        }
+
         /// <summary>The line item with this ID, or null when the line has none.</summary>
         public clsLineItem GetLineItem(Guid lineItemID)
         {

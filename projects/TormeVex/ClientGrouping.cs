@@ -1,0 +1,12 @@
+using System;
+
+namespace TormeVex
+{
+    /// <summary>A client grouping a client belongs to, by its ID and its integration IDs.</summary>
+    public class ClientGrouping
+    {
+        public Guid ClientGroupingID { get; set; }
+        public string IntegrationID { get; set; }
+        public string IntegrationID2 { get; set; }
+    }
+}

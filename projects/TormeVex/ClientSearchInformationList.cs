@@ -1,0 +1,9 @@
+using System.Collections.Generic;
+
+namespace TormeVex
+{
+    /// <summary>The clients a search found.</summary>
+    public class ClientSearchInformationList : List<ClientSearchInformation>
+    {
+    }
+}

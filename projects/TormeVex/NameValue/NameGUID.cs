@@ -1,0 +1,11 @@
+using System;
+
+namespace TormeVex.NameValue
+{
+    /// <summary>A name with its GUID, such as a client.</summary>
+    public class NameGUID
+    {
+        public Guid ID { get; set; }
+        public string Name { get; set; }
+    }
+}

@@ -1,0 +1,9 @@
+using System.Collections.Generic;
+
+namespace TormeVex.StockUnits
+{
+    /// <summary>A list of stock unit descriptions.</summary>
+    public class StockUnitDescriptionList : List<StockUnitDescription>
+    {
+    }
+}

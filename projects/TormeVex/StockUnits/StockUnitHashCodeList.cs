@@ -1,0 +1,16 @@
+using System.Collections.Generic;
+
+namespace TormeVex.StockUnits
+{
+    /// <summary>The hash codes of a stock unit.</summary>
+    public class StockUnitHashCodeList : List<StockUnitHashCode>
+    {
+        public StockUnitHashCodeList()
+        {
+        }
+
+        public StockUnitHashCodeList(int Capacity) : base(Capacity)
+        {
+        }
+    }
+}

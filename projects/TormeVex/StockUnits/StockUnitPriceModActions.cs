@@ -1,0 +1,7 @@
+namespace TormeVex.StockUnits
+{
+    /// <summary>What a price mod action does with its amount, stored as an int (StockUnitPriceModActions.Action).</summary>
+    public enum StockUnitPriceModActions
+    {
+    }
+}
