@@ -508,11 +508,11 @@ namespace ZALDETIA.PartsConfigurator.Data
                 }
 
                 StringBuilder basePartSearch = DataAccessCommon.GetBasePartSearchWhereClause(
-                                                    Security_OnlyBeta: _partsOnlyDealer,
-                                                    TokenID: _tokenID,
-                                                    UseTokenFiltering: m_AppConfig.UseTokenFiltering,
-                                                    SecurityFilter: m_sSecurityRestrictionForSearch,
-                                                    BrandFilter: m_sBrandRestrictionForSearch,
+                                                    partsOnlyDealer: _partsOnlyDealer,
+                                                    tokenId: _tokenID,
+                                                    useTokenFiltering: m_AppConfig.UseTokenFiltering,
+                                                    securityRestrictionForSearch: m_sSecurityRestrictionForSearch,
+                                                    brandRestrictionForSearch: m_sBrandRestrictionForSearch,
                                                     dbInfo);
 
                 // This appends an AND group that is opened here and closed in each branch. Without
@@ -865,11 +865,11 @@ namespace ZALDETIA.PartsConfigurator.Data
                 string orderBy = " ORDER BY Brands.BrandName, Catalogs.CatalogName, Products.ProductName, StylesShapes.StyleShapeName";
 
                 StringBuilder basePartSearch = DataAccessCommon.GetBasePartSearchWhereClause(
-                    Security_OnlyBeta: _partsOnlyDealer,
-                    TokenID: _tokenID,
-                    UseTokenFiltering: m_AppConfig.UseTokenFiltering,
-                    SecurityFilter: m_sSecurityRestrictionForSearch,
-                    BrandFilter: m_sBrandRestrictionForSearch,
+                    partsOnlyDealer: _partsOnlyDealer,
+                    tokenId: _tokenID,
+                    useTokenFiltering: m_AppConfig.UseTokenFiltering,
+                    securityRestrictionForSearch: m_sSecurityRestrictionForSearch,
+                    brandRestrictionForSearch: m_sBrandRestrictionForSearch,
                     dbInfo);
 
                 using (OleDbConnection connection = new OleDbConnection(dbInfo.DatabaseConnectionString))
@@ -921,15 +921,15 @@ namespace ZALDETIA.PartsConfigurator.Data
         public List<PartTreeNode> GetAllTreeNodes(int AdditionalDatabaseID)
         {
             List<PartTreeNode> treeNodes = DataAccessCommon.GetFullTree(
-                                  databaseInfos: m_oPKBrandIdToConnection.Values,
-                                  BrandFilter: m_sBrandRestriction,
-                                  TokenID: _tokenID,
-                                  UseTokenFiltering: m_AppConfig.UseTokenFiltering,
-                                  SecurityFilter: m_sSecurityRestrictionForTree,
-                                  Security_OnlyBeta: _partsOnlyDealer,
-                                  IncludeParts: false,
-                                  includeDefunctParts: false,
-                                  AdditionalDatabaseID: AdditionalDatabaseID);
+                                  dbInfos: m_oPKBrandIdToConnection.Values,
+                                  brandRestriction: m_sBrandRestriction,
+                                  tokenId: _tokenID,
+                                  useTokenFiltering: m_AppConfig.UseTokenFiltering,
+                                  securityRestrictionForTree: m_sSecurityRestrictionForTree,
+                                  partsOnlyDealer: _partsOnlyDealer,
+                                  unFlattenNodes: false,
+                                  loadPartIdsForTreeNodes: false,
+                                  additionalDatabaseId: AdditionalDatabaseID);
 
             // Flatten any Spacer nodes
             DataAccessCommon.FlattenSpacerNodes(treeNodes);
@@ -995,14 +995,15 @@ namespace ZALDETIA.PartsConfigurator.Data
         public List<PartTreeNode> GetFullTree()
         {
             return DataAccessCommon.GetFullTree(
-                                databaseInfos: m_oPKBrandIdToConnection.Values,
-                                BrandFilter: m_sBrandRestriction,
-                                TokenID: _tokenID,
-                                UseTokenFiltering: m_AppConfig.UseTokenFiltering,
-                                SecurityFilter: m_sSecurityRestrictionForTree,
-                                Security_OnlyBeta: _partsOnlyDealer,
-                                IncludeParts: true,
-                                includeDefunctParts: true);
+                                dbInfos: m_oPKBrandIdToConnection.Values,
+                                brandRestriction: m_sBrandRestriction,
+                                tokenId: _tokenID,
+                                useTokenFiltering: m_AppConfig.UseTokenFiltering,
+                                securityRestrictionForTree: m_sSecurityRestrictionForTree,
+                                partsOnlyDealer: _partsOnlyDealer,
+                                unFlattenNodes: false,
+                                loadPartIdsForTreeNodes: true,
+                                additionalDatabaseId: null);
         }
 
         public List<Part> GetAllParts()

@@ -51,6 +51,10 @@ namespace ZALDETIA.ApplicationConfiguration
         public string WebAuthenticationKey { get; private set; }
         public bool DisableConnectivityTestPrompt { get; private set; }
         public bool AllowDataCaching { get; private set; }
+
+        public string ReportOptionsTitle { get; private set; }
+
+        public bool SaveSelectedReportSettings { get; private set; }
         public bool DealerSystem { get; private set; }
         public bool UseLineLevelInstallation { get; private set; }
         public bool EnableRetentionAndHeldItems { get; private set; }
@@ -147,6 +151,8 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "WebAuthenticationKey": WebAuthenticationKey = sValue; break;
                 case "DisableConnectivityTestPrompt": DisableConnectivityTestPrompt = bValue; break;
                 case "AllowDataCaching": AllowDataCaching = bValue; break;
+                case "ReportOptionsTitle": ReportOptionsTitle = sValue; break;
+                case "SaveSelectedReportSettings": SaveSelectedReportSettings = bValue; break;
                 case "DealerSystem": DealerSystem = bValue; break;
                 case "UseLineLevelInstallation": UseLineLevelInstallation = bValue; break;
                 case "EnableRetentionAndHeldItems": EnableRetentionAndHeldItems = bValue; break;
