@@ -14,7 +14,6 @@ using System.Windows.Media.Imaging;
 using System.Windows.Threading;
 
 using TormeVex;
-using TormeVex.Enumerations;
 using TormeVex.Quotation;
 using WeltaRia.ProgrammingPoints;
 using MyUtilities = TormeVex.MyUtilities;
@@ -770,7 +769,7 @@ namespace ZALDETIA.Controls.LineItemControl {
         else {
           if (LineItemInformation.SharedResources.Settings.AppObject.AppConfig.ShowLineItemLongDescriptionAsToolTip) {
             AddTextBlock(LineItemInformation.Description, iRow, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Description),
-                   GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description),
+                   GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description), 1,
                    LineItemDisplayColumns.Description, LineItemDisplayPriceTypes.None,
                    clearExistingControls, LineItemDisplayGridTypes.Main, WPFTextAlignment.FromStyle, false, LineItemInformation.LongDescription);
           }
@@ -1028,7 +1027,7 @@ namespace ZALDETIA.Controls.LineItemControl {
                  1,
                  LineItemDisplayColumns.CustomerCalculatedPrice, LineItemDisplayPriceTypes.Customer,
                  clearExistingControls, gridType, WPFTextAlignment.FromStyle, false, row,
-                  AdditionalDisplayRows.CustomerListPrice);
+                  AdditionalDisplayRows.PromoCustomerListPrice);
               // CUSOMER LIST EXT
               oOverride.PricingDisplayType = PricingDisplayTypes.LineItemCustomerListExt;
               // Formatted with "c" in the current culture, so the text matches the culture that
@@ -1044,7 +1043,7 @@ namespace ZALDETIA.Controls.LineItemControl {
                  1,
                  LineItemDisplayColumns.CustomerListExtended, LineItemDisplayPriceTypes.Customer,
                  clearExistingControls, gridType, WPFTextAlignment.FromStyle, false, row,
-                 AdditionalDisplayRows.CustomerListPrice);
+                 AdditionalDisplayRows.PromoCustomerListPrice);
 
               iCurrentRow++;
             }
@@ -1070,7 +1069,7 @@ namespace ZALDETIA.Controls.LineItemControl {
              1,
              LineItemDisplayColumns.CustomerCalculatedPrice, LineItemDisplayPriceTypes.Customer,
              clearExistingControls, gridType, WPFTextAlignment.FromStyle, false, iCurrentRow,
-              AdditionalDisplayRows.CustomerAlternatePrice);
+              AdditionalDisplayRows.PromoCustomerPrice);
 
           // Scaled Quantity Discount
           if (gridType == LineItemDisplayGridTypes.Price) {
@@ -1080,7 +1079,7 @@ namespace ZALDETIA.Controls.LineItemControl {
               // type. A zero discount value is allowed only on a master line.
               if (oCustomerPromotions.Count == 1 &&
                 oCustomerPromotions[0].IsTieredPromotion &&
-                oCustomerPromotions[0].TieredDiscountType == CommonLibrary.CustomerPriceItem.TieredDiscountTypes.Scaled) {
+                oCustomerPromotions[0].TieredDiscountType == CustomerPriceItem.TieredDiscountTypes.Scaled) {
                 if (oCustomerPromotions[0].TieredDiscountValue != 0 || LineItemInformation.IsLineItemMaster) {
                   double adjustmentAmt;
                   double.TryParse(LineItemInformation.CustomerPrice, System.Globalization.NumberStyles.Currency, System.Globalization.CultureInfo.CurrentCulture.NumberFormat, out adjustmentAmt);
@@ -1103,7 +1102,7 @@ namespace ZALDETIA.Controls.LineItemControl {
                         1,
                         LineItemDisplayColumns.CustomerCalculatedPrice, LineItemDisplayPriceTypes.Customer,
                         clearExistingControls, gridType, WPFTextAlignment.FromStyle, false, iCurrentRow + 1,
-                        AdditionalDisplayRows.CustomerAlternatePrice
+                        AdditionalDisplayRows.PromoCustomerPrice
                         );
                   }
                 }
@@ -1124,7 +1123,7 @@ namespace ZALDETIA.Controls.LineItemControl {
              1,
              LineItemDisplayColumns.CustomerListExtended, LineItemDisplayPriceTypes.Customer,
              clearExistingControls, gridType, WPFTextAlignment.FromStyle, false, iCurrentRow,
-              AdditionalDisplayRows.CustomerAlternatePriceExtended);
+              AdditionalDisplayRows.PromoCustomerPriceExtended);
 
           // PROMO TEXT
           if (oCustomerPromotions.Count > 0) {
@@ -1552,7 +1551,7 @@ namespace ZALDETIA.Controls.LineItemControl {
         else {
           if (LineItemInformation.SharedResources.Settings.AppObject.AppConfig.ShowLineItemLongDescriptionAsToolTip) {
             AddTextBlock(LineItemInformation.Description, iRow, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Description),
-                   GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description),
+                   GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description), 1,
                    LineItemDisplayColumns.Description, LineItemDisplayPriceTypes.None,
                    clearExistingControls, LineItemDisplayGridTypes.Main, WPFTextAlignment.FromStyle, false, LineItemInformation.LongDescription);
           }
