@@ -23,7 +23,7 @@ namespace FENMERO.UnitConfigurationDataAccess
         public DataAccess(Configuration.SqlConfiguration sqlConfiguration, UnitConfigurationBlobStorageConfiguration configuration)
         {
             SqlDataAccess = new DataAccessSql(sqlConfiguration);
-            BlobDataAccess = new DataAccessAzureBlob(new Configuration.BlobConfiguration(configuration.StorageLocation, configuration.UnitConfigurationLocation, configuration.UnitConfigurationToken, configuration.UnitConfigurationKey));
+            BlobDataAccess = new DataAccessAzureBlob(new Configuration.BlobConfiguration((Configuration.BlobConfiguration.ProviderTypes)configuration.StorageLocation, configuration.UnitConfigurationLocation, configuration.UnitConfigurationToken, configuration.UnitConfigurationKey));
         }
 
         public IBlobDataAccess BlobDataAccess { get; }

@@ -4,7 +4,6 @@ using ZALDETIA.ApplicationConfiguration;
 using TormeVex;
 using TormeVex.Hashing;
 using TormeVex.Quotation;
-using Configuration;
 
 namespace FENMERO.UnitConfigurationDataAccess
 {
@@ -119,6 +118,7 @@ namespace FENMERO.UnitConfigurationDataAccess
                 // Example: "c:\data\db.mdb" becomes "c:\data\Save\UnitConfigurations\".
                 sDir = (sSelectedDbLocation.Contains("\\") ? sSelectedDbLocation.Substring(0, sSelectedDbLocation.LastIndexOf("\\")) : sSelectedDbLocation) + "\\Save\\";
                 sDir += sUnitConfigDirectory + "\\";
+                sDir = sDir.Replace('\\', Path.DirectorySeparatorChar);
 
                 // A missing folder is not an error; the result is empty XML or a null native
                 // value.

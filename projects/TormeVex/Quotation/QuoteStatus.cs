@@ -3,6 +3,7 @@ namespace TormeVex.Quotation
     /// <summary>The state of a quote in its life; stored as an int.</summary>
     public enum QuoteStatus
     {
-        Nothing
+        Nothing,
+        RetailSale
     }
 }

@@ -23,6 +23,8 @@ namespace TormeVex.Quotation
         public string HashCode { get; set; }
         public string HashCodeNoLineNumbers { get; set; }
         public string HashCodeLineItemNumbers { get; set; }
+        /// <summary>What the last repair of the unit configuration reported.</summary>
+        public string LineItemControlErrorMessage { get; set; }
 
         public List<clsLineItem> LineItems { get; } = new List<clsLineItem>();
 

@@ -1,0 +1,21 @@
+namespace ZALDETIA.ApplicationConfiguration
+{
+    /// <summary>
+    /// Immutable holder of where the FENMERO remoting server listens: tcp://IPAddress:PortNumber/ServerName.
+    /// </summary>
+    public class FENMERORemotingConfiguration
+    {
+        public FENMERORemotingConfiguration(string ipAddress, int portNumber, string serverName)
+        {
+            this.IPAddress = ipAddress;
+            this.PortNumber = portNumber;
+            this.ServerName = serverName;
+        }
+
+        public string IPAddress { get; }
+
+        public int PortNumber { get; }
+
+        public string ServerName { get; }
+    }
+}
