@@ -5,10 +5,9 @@ Namespace Global.WeltaRia
     ''' object the program hands in, through which the wrapping's hooks run.
     ''' </summary>
     Public MustInherit Class VSAWrapping
+        Inherits AVSAWrapping
 
         Public Property LibraryObject As AVSALibrary
-
-        Public ReadOnly Property QuestionGroups As New QuestionGroupList
 
         Public MustOverride Sub DrawMe()
 

@@ -10,6 +10,15 @@ Namespace Global.WeltaRia
             End Get
         End Property
 
+        ''' <summary>Copies of the groups, so that a calculation on them leaves these unchanged.</summary>
+        Public Function Clone() As QuestionGroupList
+            Dim copy As New QuestionGroupList
+            For Each group As QuestionGroup In Me
+                copy.Add(group.Clone())
+            Next
+            Return copy
+        End Function
+
     End Class
 
 End Namespace

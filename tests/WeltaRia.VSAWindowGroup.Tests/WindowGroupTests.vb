@@ -1,0 +1,156 @@
+Imports WeltaRia
+Imports Xunit
+Imports ProductWindowGroup = WeltaRia.VSAWindowGroup.WindowGroup
+
+Public Class WindowGroupTests
+
+    ''' <summary>
+    ''' The PK library the program hands in: answers IsFieldService, fills the overall dimensions
+    ''' of the wrapping it is given (attaching it to its windowsets, as a wrapping is), and
+    ''' records each call.
+    ''' </summary>
+    Private Class TestLibrary
+        Inherits AVSALibrary
+
+        Public FieldService As Boolean
+        Public ReadOnly Calls As New List(Of String)
+        Public ReadOnly Arguments As New List(Of Object())
+
+        Public Overrides Function RunFunction(ByVal FunctionName As String, ByVal ParamArray Parameters() As Object) As Object
+            Return Nothing
+        End Function
+
+        Public Overrides Function RunPKLibraryClassFunction(ByVal LibraryID As Integer, ByVal ClassName As String, ByVal FunctionName As String, ByVal ParamArray Parameters() As Object) As Object
+            Calls.Add(LibraryID & " " & ClassName & "." & FunctionName)
+            Arguments.Add(Parameters)
+            If FunctionName = "CustomCondition" Then Return FieldService And Parameters(0) = "IsFieldService"
+            If FunctionName = "SetWrappingOverallDimensionValues" Then
+                Dim wrapping As AVSAWrapping = Parameters(0)
+                For Each ws As AWindowset In wrapping.WindowSets
+                    ws.ParentWrapping.Add(wrapping)
+                Next
+                Dim overall As QuestionGroup = wrapping.QuestionGroups("Overall Dimensions")
+                overall.Questions("Overall Width").CurrentFloatValue = 36.5F * wrapping.Windows.Count
+                overall.Questions("Overall Height").CurrentFloatValue = 48.25F
+                overall.Questions("Overall Rough Opening Width").CurrentFloatValue = 99
+            End If
+            Return Nothing
+        End Function
+    End Class
+
+    Private Class TestWrapping
+        Inherits AVSAWrapping
+    End Class
+
+    Private Class TestDataAccess
+        Inherits AVSADataAccess
+
+        Public Overrides Function GetMullWindowGroupClass(ByVal ID As Integer) As AVSAWrapping
+            Return New TestWrapping
+        End Function
+    End Class
+
+    ''' <summary>Reaches the mulling hook that the program calls on the group.</summary>
+    Private Class MullCheckGroup
+        Inherits ProductWindowGroup
+
+        Public Function MayMull(ByVal mull As Mull) As Boolean
+            Return MullSplitsWrapping(mull, False)
+        End Function
+    End Class
+
+    Private Shared Function GroupWithUnitAnswer(ByVal library As TestLibrary, ByVal question As String, ByVal answer As String, Optional ByVal answerVisible As Boolean = True) As MullCheckGroup
+        Dim unit As New QuestionGroup With {.BackendName = "Unit"}
+        unit.Questions.Add(New Question With {.BackendName = question, .Visible = True, .CurrentAnswer = New Answer With {.StringValue = answer, .Visible = answerVisible}})
+        Dim window As New Window
+        window.QuestionGroups.Add(unit)
+        Dim windowset As New AWindowset
+        windowset.Windows.Add(window)
+        Dim group As New MullCheckGroup With {.LibraryObject = library}
+        group.WindowSets.Add(windowset)
+        Return group
+    End Function
+
+    Private Shared ReadOnly MullOfWindows As New Mull With {.MullType = MullTypes.MULL}
+
+    <Fact>
+    Public Sub FieldServiceWindowMullsOnlyAsCompleteUnit()
+        Dim library As New TestLibrary With {.FieldService = True}
+        Dim sash = GroupWithUnitAnswer(library, "Replacement Item", "Sash Only")
+
+        Assert.False(sash.MayMull(MullOfWindows))
+        Assert.Equal("200 CSSharedFunctions.CustomCondition", library.Calls(0))
+        Assert.Equal(New Object() {"IsFieldService", sash.WindowSets(0).Windows(0)}, library.Arguments(0))
+        Assert.True(GroupWithUnitAnswer(library, "Replacement Item", "Complete Unit").MayMull(MullOfWindows))
+    End Sub
+
+    <Fact>
+    Public Sub OtherWindowMullsAsCompleteUnitOrFrameOnly()
+        Dim library As New TestLibrary
+
+        Assert.True(GroupWithUnitAnswer(library, "Unit Type", "Frame Only").MayMull(MullOfWindows))
+        Assert.False(GroupWithUnitAnswer(library, "Unit Type", "Sash Only").MayMull(MullOfWindows))
+    End Sub
+
+    <Fact>
+    Public Sub HiddenAnswerOrOtherMullTypeLeavesMullingAllowed()
+        Dim library As New TestLibrary
+        Assert.True(GroupWithUnitAnswer(New TestLibrary, "Unit Type", "Sash Only", False).MayMull(MullOfWindows))
+
+        Assert.True(GroupWithUnitAnswer(library, "Unit Type", "Sash Only").MayMull(New Mull With {.MullType = MullTypes.FieldMull}))
+        Assert.Empty(library.Calls)
+    End Sub
+
+    <Fact>
+    Public Sub InclusionLimitationsLeaveOutMullingMessages()
+        Dim group As New ProductWindowGroup
+        Dim kept As New Limitations With {.Message = "Width exceeds 96 in."}
+        group.InclusionLimitations.Add(New Limitations With {.Message = "Unit 2 cannot be mulled to the unit 1"})
+        group.InclusionLimitations.Add(kept)
+
+        Assert.Equal({kept}, group.CalcCustomInclusionLimitations())
+    End Sub
+
+    <Fact>
+    Public Sub CalculateBOMHandsTheGroupToTheLineItemSetup()
+        Dim library As New TestLibrary
+        Dim group As New ProductWindowGroup With {.LibraryObject = library}
+
+        group.CalculateBOM()
+
+        Assert.Equal({"205 WindowsetInitialSetup.CreateAdditionalLineItems"}, library.Calls)
+        Assert.Equal(New Object() {group, group.WindowSets}, library.Arguments(0))
+    End Sub
+
+    <Fact>
+    Public Sub DescriptionStoresTheVisibleOverallDimensionsOnTheGroup()
+        Dim library As New TestLibrary
+        Dim overall As New QuestionGroup With {.BackendName = "Overall Dimensions"}
+        overall.Questions.Add(New Question With {.BackendName = "Overall Width", .Visible = True})
+        overall.Questions.Add(New Question With {.BackendName = "Overall Height", .Visible = True})
+        overall.Questions.Add(New Question With {.BackendName = "Overall Rough Opening Width"})
+        Dim mullWrapping As New TestWrapping
+        mullWrapping.QuestionGroups.Add(overall)
+        Dim group As New ProductWindowGroup With {.LibraryObject = library, .DataAccess = New TestDataAccess}
+        group.mullWindowGroups.Add(New AMullWindowGroup With {.WrappingDLL = mullWrapping})
+        For i As Integer = 1 To 2
+            Dim windowset As New AWindowset With {.WSID = i}
+            windowset.Windows.Add(New Window With {.ParentWindowset = windowset})
+            group.WindowSets.Add(windowset)
+        Next
+        Dim height As New Dimension With {.BackendName = "Overall Height", .DisplayName = "Height"}
+        group.Dimensions.Add(height)
+
+        group.GenerateDescription()
+
+        Assert.Equal({"215 WindowDimensionLogic.SetWrappingOverallDimensionValues"}, library.Calls)
+        Assert.Equal(True, library.Arguments(0)(1))
+        Assert.Equal(2, group.Dimensions.Count)
+        Assert.Equal(73.0F, group.Dimensions("Overall Width").Value)
+        Assert.Equal("Overall Width", group.Dimensions("Overall Width").DisplayName)
+        Assert.Same(height, group.Dimensions("Overall Height"))
+        Assert.Equal(48.25F, height.Value)
+        Assert.All(group.WindowSets, Sub(ws) Assert.Empty(ws.ParentWrapping))
+    End Sub
+
+End Class
