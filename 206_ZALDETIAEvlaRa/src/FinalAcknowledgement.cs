@@ -101,12 +101,12 @@ namespace ZALDETIA.EvlaRa
             // whether or not WorkingPath already ends with one.
             m_sTempFilesPath = m_oIntegrationObject.WorkingPath;
 
-            if (!m_sTempFilesPath.EndsWith("\\"))
+            if (!m_sTempFilesPath.EndsWith(Path.DirectorySeparatorChar.ToString()))
             {
-                m_sTempFilesPath += "\\";
+                m_sTempFilesPath += Path.DirectorySeparatorChar;
             }
 
-            m_sTempFilesPath += "JalnenexIntegrationTemp\\";
+            m_sTempFilesPath += "JalnenexIntegrationTemp" + Path.DirectorySeparatorChar;
 
             // Creates the temp folder up front, so the file writes in GenerateJalnenexXMLFile only
             // fail on a bad quote or an IO error.

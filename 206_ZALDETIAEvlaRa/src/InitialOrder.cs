@@ -84,12 +84,12 @@ namespace ZALDETIA.EvlaRa
 
             // The trailing separator is added before the subfolder so the path joins correctly
             // whether or not WorkingPath already ends with one.
-            if (!m_sTempFilesPath.EndsWith("\\"))
+            if (!m_sTempFilesPath.EndsWith(Path.DirectorySeparatorChar.ToString()))
             {
-                m_sTempFilesPath += "\\";
+                m_sTempFilesPath += Path.DirectorySeparatorChar;
             }
 
-            m_sTempFilesPath += "JalnenexIntegrationTemp\\";
+            m_sTempFilesPath += "JalnenexIntegrationTemp" + Path.DirectorySeparatorChar;
 
             if (!Directory.Exists(m_sTempFilesPath))
             {
