@@ -384,7 +384,7 @@ namespace WeltaRia.LineItemOptions
     /// <param name="CommandTimeout">Command timeout</param>
     /// <param name="LineItemOptionsSchema">Schema placed here</param>
     /// <param name="LineItemOptionsDataAdapter">Data adapter with default commands generated</param>
-    public static void GetLIOptionsSchemaInformation(SqlConnection Connection, int CommandTimeout, out DataTable LineItemOptionsSchema, out SqlDataAdapter LineItemOptionsDataAdapter)
+    public static void GetLIOptionsSchemaInformation(SqlConnection Connection, int CommandTimeout, ref DataTable LineItemOptionsSchema, ref SqlDataAdapter LineItemOptionsDataAdapter)
     {
       string sqlString = @"SELECT * FROM LineItemOptions WHERE 1=0";
       var sqlCommand = new SqlCommand(sqlString, Connection);

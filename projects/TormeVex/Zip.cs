@@ -21,6 +21,17 @@ namespace TormeVex
             }
         }
 
+        /// <summary>The bytes of the single entry, for binary data.</summary>
+        public static byte[] UnZipDataByte(byte[] data)
+        {
+            using (ZipFile zip = ZipFile.Read(new MemoryStream(data)))
+            using (MemoryStream output = new MemoryStream())
+            {
+                zip[EntryName].Extract(output);
+                return output.ToArray();
+            }
+        }
+
         public static string UnZipData(byte[] data)
         {
             return UnZipData(data, null);

@@ -1,4 +1,7 @@
+using System;
 using System.Collections.Generic;
+using System.Data;
+using System.Data.SqlClient;
 
 namespace WeltaRia.WebCommon
 {
@@ -6,7 +9,7 @@ namespace WeltaRia.WebCommon
     /// The branded database entries of one brand's version, as a flat list (web service) or
     /// keyed by the entries' own key fields (local).
     /// </summary>
-    public class BrandParadigmPlusVersionDatabaseInfo
+    public class BrandParadigmPlusVersionDatabaseInfo : IDisposable
     {
         public BrandParadigmPlusVersionDatabaseInfo(BrandParadigmPlusVersionDatabaseInfoContext context)
         {
@@ -20,5 +23,73 @@ namespace WeltaRia.WebCommon
         public List<BrandedParadigmPlusDatabaseInfo> DatabaseInfosFlat { get; private set; }
 
         public Dictionary<BrandedParadigmPlusDatabaseInfo, BrandedParadigmPlusDatabaseInfo> DatabaseInfos { get; private set; }
+
+        private SqlConnection m_oConnection;
+
+        /// <summary>LineItemOptions' form: the brand version's own database (AllTablesLocal), or null.</summary>
+        public BrandParadigmPlusVersionDatabaseInfo(SqlConnection connection, BrandParadigmPlusVersionDatabaseInfoContext context)
+            : this(context)
+        {
+            m_oConnection = connection;
+        }
+
+        /// <summary>Lookups can be made: collected for the web service, or read from a local database.</summary>
+        public bool IsValid()
+        {
+            return Context == BrandParadigmPlusVersionDatabaseInfoContext.WebService || m_oConnection != null;
+        }
+
+        /// <summary>
+        /// Records a pending lookup and the row it fills; a lookup already held gets the row added
+        /// instead of a second entry.
+        /// </summary>
+        public void AddInfo(BrandedParadigmPlusDatabaseInfo info, DataRow row)
+        {
+            BrandedParadigmPlusDatabaseInfo held;
+            if (!DatabaseInfos.TryGetValue(info, out held))
+            {
+                held = info;
+                DatabaseInfos.Add(held, held);
+                DatabaseInfosFlat.Add(held);
+            }
+            held.AddRow(row);
+        }
+
+        // The AllTablesLocal lookups read the brand version's ParadigmPlus tables, whose layout the
+        // tree does not hold; they are not written yet.
+        public void LoadQnA(BrandedParadigmPlusDatabaseInfoType type, Guid questionID, Guid answerID, ref string questionGroupBackendName, ref string questionBackendName, ref string answerBackendName)
+        {
+            throw LocalTablesMissing();
+        }
+
+        public string LoadTemplateDisplayName(int templateType, int templateID)
+        {
+            throw LocalTablesMissing();
+        }
+
+        public string LoadDimensionAnswerDisplayName(BrandedParadigmPlusDatabaseInfoType type, Guid answerID)
+        {
+            throw LocalTablesMissing();
+        }
+
+        public string LoadMullValueDisplayName(Guid answerID)
+        {
+            throw LocalTablesMissing();
+        }
+
+        public string LoadMullAnswer(int mullAnswerID)
+        {
+            throw LocalTablesMissing();
+        }
+
+        private static Exception LocalTablesMissing()
+        {
+            return new NotSupportedException("The local ParadigmPlus lookup tables are not available.");
+        }
+
+        public void Dispose()
+        {
+            m_oConnection = null;
+        }
     }
 }

@@ -15,6 +15,18 @@ namespace WeltaRia.WebCommon
         WindowDimensionDisplayName,
         WindowSetDimensionDisplayName,
         MullValues,
-        MullAnswers
+        MullAnswers,
+
+        // The names LineItemOptions uses for the same lookups.
+        GetTemplateDisplayName = Template,
+        LoadQnA_GL = GrilleAppQnA,
+        LoadQnA_XQ = WindowQnA,
+        LoadQnA_XG = WrappingQnA,
+        LoadQnA_SD = WindowDimensionBackendNames,
+        LoadQnA_WD = WindowSetDimensionBackendNames,
+        GetDimensionDisplayName_UD = WindowDimensionDisplayName,
+        GetDimensionDisplayName_WSD = WindowSetDimensionDisplayName,
+        LoadMullValueDisplayName = MullValues,
+        LoadQnA_MullValue = MullAnswers
     }
 }

@@ -4,6 +4,8 @@ namespace TormeVex.Brands
     public enum BrandStatus
     {
         Unknown = 0,
-        Active = 1
+        Active = 1,
+        // The brands that opted in to this version's data (LineItemOptions' connection lookup).
+        OptedIn = 2
     }
 }

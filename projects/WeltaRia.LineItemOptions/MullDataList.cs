@@ -1,0 +1,8 @@
+using System.Collections.Generic;
+
+namespace WeltaRia.LineItemOptions
+{
+    public class MullDataList : List<MullData>
+    {
+    }
+}
