@@ -153,7 +153,7 @@ Public Module Module1
                 ' "10,11", and an empty list gives "".
                 strDelimitedData = batchOrders(i).AssemblySequenceID
             Else
-                strDelimitedData += strDelimiter + batchOrders(i).AssemblySequenceID
+                strDelimitedData += strDelimiter & batchOrders(i).AssemblySequenceID
             End If
         Next
         Return strDelimitedData
