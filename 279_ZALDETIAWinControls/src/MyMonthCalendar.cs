@@ -569,9 +569,11 @@ namespace ZALDETIA.WinControls
 			{
 				if( cellFormat != value )
 				{
-					// The cells keep the CellFormat given to them in InitCell, and the
-					// CellFormatChanged handler stays on the old instance.
+					cellFormat.CellFormatChanged -= new EventHandler(OnCellFormatChanged);
 					cellFormat = value ;
+					cellFormat.CellFormatChanged += new EventHandler(OnCellFormatChanged);
+					for (int i = 0; i < days.Count; i++)
+						days[i].CellFormat = value;
 					this.Invalidate( true );
 				}
 			}
@@ -620,7 +622,7 @@ namespace ZALDETIA.WinControls
 		}
 		public override Font Font
 		{
-			get { return font ;}
+			get { return font ?? base.Font; }
 			set
 			{
 				if( font != value )

@@ -288,7 +288,7 @@ namespace ZALDETIA.WinControls.Component
 	/// <summary>
 	/// Shift
 	/// </summary>
-	public class Shift 
+	public partial class Shift 
 	{
 		private int shiftID;
 		private int shiftInstanceID;

@@ -28,7 +28,7 @@ namespace ZALDETIA.WinControls.Component
 		private bool mouseover;
 		private int cellIndex;
 		private CalendarDay m_oCalendarDay;
-		private ShiftCollection m_oShifts;
+		private ShiftCollection m_oShifts = new ShiftCollection();
 		private DateTime cellDate;
 		private CalendarDayType cellType;
 		private System.Windows.Forms.RichTextBox richText;
@@ -365,7 +365,7 @@ namespace ZALDETIA.WinControls.Component
 
 
 				MasterDropData mdata = new MasterDropData();
-				mdata.MasterID = masterid;
+				mdata.MasterID = Convert.ToInt32(e.Data.GetData(typeof(int)));
 				mdata.DestinationCell = this;
 				mdata.DestinationShift = m_oShifts[m_iSelectedShift];
                 if (this.CellDragDrop != null)

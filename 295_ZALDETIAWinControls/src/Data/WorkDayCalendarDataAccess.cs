@@ -1,6 +1,7 @@
 using System;
 using System.Data.SqlClient;
 using System.Data;
+using ZALDETIA.WinControls.Component;
 
 namespace ZALDETIA.WinControls.Data
 {

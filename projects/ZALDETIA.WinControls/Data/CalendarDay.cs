@@ -1,0 +1,18 @@
+// Missing from the first commit: a day of the work calendar (or a preset day), written from its callers.
+using System;
+
+namespace ZALDETIA.WinControls.Data
+{
+	public class CalendarDay
+	{
+		public string ID = Guid.Empty.ToString();
+		public string BranchID = Guid.Empty.ToString();
+		public int Year;
+		public int Month;
+		public int Day;
+		public CalendarDayType Type;
+		public string Description;
+		public string Notes;
+		public ShiftCollection Shifts = new ShiftCollection();
+	}
+}
