@@ -339,7 +339,7 @@ namespace ZALDETIA.StockUnitManagement
         /// the given level. It throws if a node has fewer than two attributes or the value is not
         /// numeric.
         /// </summary>
-        private int MessageCount(string sXML, PKConversionErrorLevels type)
+        private int MessageCount(string sXML, CommonLibrary.PKConversionErrorLevels type)
         {
             var Doc = new XmlDocument();
             // Setting the resolver to null stops external entities and DTDs from being fetched

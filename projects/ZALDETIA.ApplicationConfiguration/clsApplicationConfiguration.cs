@@ -64,6 +64,14 @@ namespace ZALDETIA.ApplicationConfiguration
         public bool UpdateShipDatesOnAppointmentConfirm { get; private set; }
         public bool UseWorkCalendar { get; private set; }
         public bool EnableWFQ { get; private set; }
+        /// <summary>Whether a stock unit update keeps and reports the configurator's warnings.</summary>
+        public bool DisplayWarningsOnPKUpdate { get; private set; }
+        /// <summary>Whether unbooked lines are filtered by product group dates.</summary>
+        public bool UseProductGroupDates { get; private set; }
+        /// <summary>The client's custom configuration, the CustomXML element (LorriTro reads it).</summary>
+        public XmlElement CustomXML { get; private set; }
+        /// <summary>How many days from today a ship date may be chosen.</summary>
+        public int ShipDateRestrictionMaxShipDateFromTodayDays { get; private set; }
         public string TerminalServerDatabaseDirectory { get; private set; }
         public bool UseSharedAppFolderForTerminalServices { get; private set; }
         public SharedDatabasesForTerminalServices SharedDatabasesForTerminalServices { get; private set; }
@@ -102,6 +110,9 @@ namespace ZALDETIA.ApplicationConfiguration
                             LoadQuoteNote(QuoteNoteConfigs.Find(oConfig => oConfig.NoteType == eNoteType), oNote);
                         }
                     }
+                    return;
+                case "CustomXML":
+                    CustomXML = (XmlElement)node;
                     return;
             }
 
@@ -168,6 +179,15 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "UpdateShipDatesOnAppointmentConfirm": UpdateShipDatesOnAppointmentConfirm = bValue; break;
                 case "UseWorkCalendar": UseWorkCalendar = bValue; break;
                 case "EnableWFQ": EnableWFQ = bValue; break;
+                case "DisplayWarningsOnPKUpdate": DisplayWarningsOnPKUpdate = bValue; break;
+                case "UseProductGroupDates": UseProductGroupDates = bValue; break;
+                case "ShipDateRestrictionMaxShipDateFromTodayDays":
+                    int iMaxShipDays;
+                    if (int.TryParse(sValue, out iMaxShipDays))
+                    {
+                        ShipDateRestrictionMaxShipDateFromTodayDays = iMaxShipDays;
+                    }
+                    break;
                 case "TerminalServerDatabaseDirectory": TerminalServerDatabaseDirectory = sValue; break;
                 case "UseSharedAppFolderForTerminalServices": UseSharedAppFolderForTerminalServices = bValue; break;
                 case "SharedDatabasesForTerminalServices":

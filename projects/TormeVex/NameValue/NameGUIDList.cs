@@ -5,5 +5,13 @@ namespace TormeVex.NameValue
     /// <summary>A list of names with their GUIDs.</summary>
     public class NameGUIDList : List<NameGUID>
     {
+        public NameGUIDList()
+        {
+        }
+
+        /// <summary>A copy of the given names.</summary>
+        public NameGUIDList(IEnumerable<NameGUID> list) : base(list)
+        {
+        }
     }
 }

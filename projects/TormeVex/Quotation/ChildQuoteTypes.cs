@@ -4,6 +4,7 @@ namespace TormeVex.Quotation
     public enum ChildQuoteTypes
     {
         Copy,
-        Revision
+        Revision,
+        Warranty
     }
 }

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 
 namespace TormeVex.Quotation
 {
@@ -19,8 +20,15 @@ namespace TormeVex.Quotation
         public int PurchasingLeadTime { get; set; }
         public clsPOLineItem POLineItem { get; set; }
 
-        /// <summary>The two user-defined fields of the line item.</summary>
-        public string[] ExtraFields { get; } = new string[2];
+        /// <summary>The user-defined fields of the line item (index 0 to 11 are used), empty until set.</summary>
+        public string[] ExtraFields { get; } = Enumerable.Repeat(string.Empty, 12).ToArray();
+
+        /// <summary>The line item's notes XML (notes/note1 .. note6), empty when it has none.</summary>
+        public string LINotes { get; set; } = string.Empty;
+        public bool OverrideDealerPrice { get; set; }
+        public bool OverrideDealerDiscount { get; set; }
+        public double Quantity { get; set; }
+        public List<LineItemWarranty> Warranties { get; } = new List<LineItemWarranty>();
 
         public List<clsLineItem> LineItems { get; } = new List<clsLineItem>();
 

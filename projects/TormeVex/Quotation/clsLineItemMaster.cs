@@ -38,7 +38,34 @@ namespace TormeVex.Quotation
             return LineItems.Count;
         }
 
+        /// <summary>The line items, each followed by its sub-lines, at every depth.</summary>
+        public List<clsLineItem> GetAllLineItems()
+        {
+            List<clsLineItem> all = new List<clsLineItem>();
+            AddWithSubLines(LineItems, all);
+            return all;
+        }
+
+        private static void AddWithSubLines(List<clsLineItem> items, List<clsLineItem> all)
+        {
+            foreach (clsLineItem item in items)
+            {
+                all.Add(item);
+                AddWithSubLines(item.LineItems, all);
+            }
+        }
+
+        /// <summary>The line items, in order.</summary>
+        public IEnumerator<clsLineItem> GetEnumerator()
+        {
+            return LineItems.GetEnumerator();
+        }
+
         public LineItemSourceType LineItemSourceType { get; set; }
+
+        /// <summary>Whether the line may be used, or why it must be removed.</summary>
+        public UseablePermissions UseablePermission { get; set; }
+        public StopTypeEnum StopType { get; set; }
 
         /// <summary>How many of the line items are shown as child lines under the master.</summary>
         public int ChildLineVisibleCount { get; private set; }

@@ -57,6 +57,12 @@ namespace TormeVex.Quotation
         /// <summary>The ten user-defined fields of the quote.</summary>
         public string[] ExtraFields { get; } = new string[10];
 
+        /// <summary>How this quote came from its parent.</summary>
+        public ChildQuoteTypes ChildType { get; set; }
+        /// <summary>The quote's notes XML (notes/note1 .. note6).</summary>
+        public string Notes { get; set; }
+        public bool Rush { get; set; }
+
         public List<clsLineItemMaster> LineItemMasters { get; } = new List<clsLineItemMaster>();
         public List<QuoteAttachmentBase> QuoteAttachments { get; } = new List<QuoteAttachmentBase>();
         public QuoteRelationShipList ParentQuotes { get; set; } = new QuoteRelationShipList();

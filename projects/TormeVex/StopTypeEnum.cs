@@ -6,6 +6,8 @@ namespace TormeVex
         NOSTOP,
         StopHere,
         StopUnlessForced,
-        OverrideStop
+        OverrideStop,
+        e_HardStop,
+        e_Warning
     }
 }

@@ -1,0 +1,10 @@
+using System;
+
+namespace TormeVex.Quotation
+{
+    /// <summary>A warranty on a line item; DateTime.MinValue as expiration means it never expires.</summary>
+    public class LineItemWarranty
+    {
+        public DateTime ExpirationDate { get; set; }
+    }
+}
