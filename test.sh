@@ -6,14 +6,32 @@ export MONO_IOMAP=all
 dotnet build Enterprise.slnx -m -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
 dlls=$(ls tests/*/bin/Debug/*.Tests.dll 2>/dev/null)
 [ -n "$dlls" ] || { echo "no test assemblies"; exit 1; }
-mkdir -p TestResults
-xvfb-run -a mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe $dlls -nologo -noshadow -parallel none -xml TestResults/xunit.xml
+rm -rf TestResults; mkdir -p TestResults
+# One runner process per test assembly. Mono now and then hangs while it unloads a test
+# assembly's app domain (its timer thread is aborted mid-sort) after every test has run; such a
+# run is stopped after two minutes and run once more.
+export RUNNER=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
+xvfb-run -a bash -c '
+rc=0
+for d in '"$(echo $dlls)"'; do
+  n=$(basename "$d" .dll)
+  for try in 1 2; do
+    timeout -k 5 120 mono "$RUNNER" "$d" -nologo -noshadow -parallel none -xml "TestResults/$n.xml"
+    r=$?
+    [ $r -ne 124 ] && [ $r -ne 137 ] && break
+    echo "$n: the runner did not end; running it again"
+  done
+  [ $r -ne 0 ] && rc=1
+done
+exit $rc'
 rc=$?
 python3 - <<'PY'
-import xml.etree.ElementTree as ET
-r = ET.parse("TestResults/xunit.xml").getroot()
-p = sum(int(a.get("passed", 0)) for a in r.iter("assembly"))
-f = sum(int(a.get("failed", 0)) + int(a.get("errors", 0)) for a in r.iter("assembly"))
+import glob, xml.etree.ElementTree as ET
+p = f = 0
+for x in glob.glob("TestResults/*.xml"):
+    for a in ET.parse(x).getroot().iter("assembly"):
+        p += int(a.get("passed", 0))
+        f += int(a.get("failed", 0)) + int(a.get("errors", 0))
 print(f"{p} passed, {f} failed")
 PY
 exit $rc
