@@ -13,6 +13,12 @@ namespace ZALDETIA.ApplicationObject
         /// <summary>The application's settings, read from its configuration files.</summary>
         public ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration AppConfig { get; set; }
 
+        /// <summary>The data access the client works against: the local store or the server database.</summary>
+        public ZALDETIA.IDataAccess.IDataAccess DataAccess { get; set; }
+
+        /// <summary>The server database's data access.</summary>
+        public ZALDETIA.IDataAccess.ARemoteDataAccessSQL RemoteDataAccessSQL { get; set; }
+
         /// <summary>The folder the application runs from.</summary>
         public string AppPath { get; set; } = System.AppDomain.CurrentDomain.BaseDirectory;
     }

@@ -12,5 +12,8 @@ namespace ZALDETIA.IDataAccess
         bool AddSmartQuote(clsQuotation quote, Guid userID, out Guid quoteHistoryID);
 
         bool DeleteLineItemMaster(Guid oIMid, Guid QuoteID);
+
+        /// <summary>The days on which nothing ships.</summary>
+        TormeVex.ExcludedDatesList GetAllExcludedDates();
     }
 }

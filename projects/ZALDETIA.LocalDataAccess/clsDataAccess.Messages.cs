@@ -13,13 +13,14 @@ namespace ZALDETIA.LocalDataAccess
     /// </summary>
     public partial class clsDataAccess
     {
-        /// <summary>The local tables of the quotes' state, links and messages, created on the first connection when missing.</summary>
+        /// <summary>The local tables of the quotes' state, links, messages and excluded ship days, created on the first connection when missing.</summary>
         private static readonly string[] cLocalTables =
         {
             "CREATE TABLE IF NOT EXISTS Quotes (QuoteID GUID PRIMARY KEY, QuoteNumber TEXT, Status INT, DirtyBit INT)",
             "CREATE TABLE IF NOT EXISTS QuotesToQuotes (ParentQuoteID GUID, ChildQuoteID GUID, comment TEXT, Parentquotenumber TEXT, Childquotenumber TEXT, ChildType INT)",
             "CREATE TABLE IF NOT EXISTS Messages (MessageID GUID PRIMARY KEY, UserID GUID, MessageName TEXT, MessageText TEXT, MessageDate DATETIME, " +
-            "BackGroundProcessing INT, DisplayMessageToUser INT, ProcessingFinished INT, MessageRead INT, ErrorOccurred INT, ErrorMessage TEXT, ReasonCode INT)"
+            "BackGroundProcessing INT, DisplayMessageToUser INT, ProcessingFinished INT, MessageRead INT, ErrorOccurred INT, ErrorMessage TEXT, ReasonCode INT)",
+            "CREATE TABLE IF NOT EXISTS ExcludedDates (ID INTEGER PRIMARY KEY, ExcludedDay DATETIME)"
         };
 
         private const string cMessageColumns = "MessageID, UserID, MessageName, MessageText, MessageDate, BackGroundProcessing, DisplayMessageToUser, ProcessingFinished, MessageRead, ErrorOccurred, ErrorMessage, ReasonCode";

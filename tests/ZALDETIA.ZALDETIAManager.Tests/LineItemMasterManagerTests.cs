@@ -48,6 +48,10 @@ namespace ZALDETIA.ZALDETIAManager.Tests
             public override bool LoadQuote(ref clsQuotation oQD) { throw new InvalidOperationException(); }
             public override bool AddSmartQuote(clsQuotation quote, Guid userID, out Guid quoteHistoryID) { throw new InvalidOperationException(); }
             public override bool DeleteLineItemMaster(Guid oIMid, Guid QuoteID) { return false; }
+            public override TormeVex.ExcludedDatesList GetAllExcludedDates() { throw new InvalidOperationException(); }
+            public override List<int> GetLicenseIDsForUser(Guid userID, string applicationName) { throw new InvalidOperationException(); }
+            public override int GetLicenseIDForClient(Guid clientID, string applicationName) { throw new InvalidOperationException(); }
+            public override TormeVex.NameValue.NameGUIDList GetAllClientsForUser(Guid UserID, bool bManufacturer) { throw new InvalidOperationException(); }
             public override bool AddSmartLineItemMaster(Guid QuoteID, clsLineItemMaster oIM, Guid quoteHistoryID, bool ForceSaveAllLines, DateTime? quoteLastModified, HistoryAction? overrideHistoryAction, QuoteHashCodeTypeVersion? quoteHashCodeTypeVersion)
             {
                 Sent.Add(new object[] { QuoteID, oIM, quoteHistoryID, ForceSaveAllLines, quoteLastModified, overrideHistoryAction, quoteHashCodeTypeVersion });

@@ -10,6 +10,10 @@ namespace WeltaRia.Log
         private readonly string m_sLogFilePath;
         private readonly bool m_bUseBlockLock;
 
+        public LogUtility(string logDirectory, string logFileName) : this(logDirectory, logFileName, false)
+        {
+        }
+
         public LogUtility(string logDirectory, string logFileName, bool useBlockLock)
         {
             m_sLogFilePath = Path.Combine(logDirectory, logFileName);
