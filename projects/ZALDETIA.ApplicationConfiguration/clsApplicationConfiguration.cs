@@ -25,6 +25,7 @@ namespace ZALDETIA.ApplicationConfiguration
             ApplicationName = string.Empty;
             RemoteServer1 = string.Empty;
             SecureService = string.Empty;
+            QuoteService = string.Empty;
             AutoloaderService = string.Empty;
             WebAuthenticationKey = string.Empty;
             ResourceSchedulingConfiguration = new ResourceSchedulingConfiguration();
@@ -47,6 +48,7 @@ namespace ZALDETIA.ApplicationConfiguration
         public string ApplicationName { get; private set; }
         public string RemoteServer1 { get; private set; }
         public string SecureService { get; private set; }
+        public string QuoteService { get; private set; }
         public string AutoloaderService { get; private set; }
         public string WebAuthenticationKey { get; private set; }
         public bool DisableConnectivityTestPrompt { get; private set; }
@@ -158,6 +160,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "ApplicationName": ApplicationName = sValue; break;
                 case "RemoteServer1": RemoteServer1 = sValue; break;
                 case "SecureService": SecureService = sValue; break;
+                case "QuoteService": QuoteService = sValue; break;
                 case "AutoloaderService": AutoloaderService = sValue; break;
                 case "WebAuthenticationKey": WebAuthenticationKey = sValue; break;
                 case "DisableConnectivityTestPrompt": DisableConnectivityTestPrompt = bValue; break;
