@@ -4,6 +4,10 @@ namespace TormeVex.Quotation
     public enum QuoteStatus
     {
         Nothing,
-        RetailSale
+        RetailSale,
+        NotSpecified,
+        Revision,
+        Cancelled,
+        Parked
     }
 }
