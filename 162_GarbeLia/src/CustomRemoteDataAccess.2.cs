@@ -8,6 +8,7 @@ using TormeVex;
 using TormeVex.NameValue;
 
 using PrineDex;
+using Quotation = TormeVex.Quotation;
 
 namespace GarbeLia
 {
@@ -193,7 +194,7 @@ namespace GarbeLia
                     // QH picks the latest workflow-begun entry per quote. QHN joins back on
                     // QuoteID and that exact EntryDate to get the user who started it, so two
                     // history rows sharing that timestamp would duplicate the task row.
-                    query += string.Format(" LEFT JOIN (SELECT QuoteID, MAX(EntryDate) EntryDate FROM QuoteHistory WHERE HistoryAction ='{0}'  GROUP BY QuoteID ) AS QH ON QH.QuoteID = Quotes.QuoteID ", (int)QuoteHistoryAction.QuoteWorkflowBegun);
+                    query += string.Format(" LEFT JOIN (SELECT QuoteID, MAX(EntryDate) EntryDate FROM QuoteHistory WHERE HistoryAction ='{0}'  GROUP BY QuoteID ) AS QH ON QH.QuoteID = Quotes.QuoteID ", (int)Quotation.HistoryAction.WorkflowStarted);
                     query += " LEFT JOIN QuoteHistory AS QHN ON QHN.QuoteID = QH.QuoteID  AND QHN.EntryDate = QH.EntryDate ";
                     query += " JOIN Tasks WITH (NOLOCK) ON QuoteWFTasks.TaskID = Tasks.TaskID ";
                     query += " INNER JOIN Clients WITH (NOLOCK) ON Clients.ClientID = Quotes.ClientID ";
@@ -845,9 +846,9 @@ namespace GarbeLia
             Int32 parentLineCount = 0;
             string query = "";
             string releaseType = "";
-            // Only DELAYED maps to "DS". Any other mode sends an empty string and counts only
+            // Only DeferredScreen maps to "DS". Any other mode sends an empty string and counts only
             // lines whose Field11 is empty.
-            if (releaseMode == SetupChargeTypeCode.DELAYED)
+            if (releaseMode == SetupChargeTypeCode.DeferredScreen)
             {
                 releaseType = "DS";
             }

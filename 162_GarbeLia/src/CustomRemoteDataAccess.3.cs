@@ -14,7 +14,7 @@ namespace GarbeLia
     /// Class for implementing remote data access functions that are specific to Alvevio
     /// that don't exist in the base class
     /// </summary>
-    public class CustomRemoteDataAccess
+    public partial class CustomRemoteDataAccess
     {
         #region GetClientUnique Identifier
 

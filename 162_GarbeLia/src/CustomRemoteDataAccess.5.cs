@@ -223,7 +223,7 @@ namespace GarbeLia
                 parameters.Add(descriptionParam);
             }
 
-            if (param.PriceMethod != PriceMethods.NotSpecified)
+            if (param.PriceMethod != PriceMethods.None)
             {
                 const string addPriceMethodClause = " AND ADF.PriceMethod = @PriceMethod ";
 

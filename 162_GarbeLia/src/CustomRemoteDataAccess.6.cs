@@ -4,9 +4,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
 using System.Data.SqlTypes;
-using ZALDETIA.WebService;
-using ZALDETIA.Services.Data;
-using ZALDETIA.Services.BusinessDataStructures;
 using TormeVex;
 using PrineDex;
 
@@ -94,7 +91,7 @@ namespace GarbeLia
                         foreach (ClientDiscountEffectiveDate date in orignalDiscountData.EffectiveDates)
                         {
                             DiscountEditorAuditLog log = new DiscountEditorAuditLog();
-                            log.Action = AuditLogStatus.RecordDeleted;
+                            log.Action = AuditLogStatus.Delete;
                             log.UserID = userID;
                             log.ClientID = newDiscountData.ClientID;
                             log.DiscountID = orignalDiscountData.SelectedDiscount.DiscountID;
@@ -132,7 +129,7 @@ namespace GarbeLia
                                 cmd.ExecuteNonQuery();
 
                                 DiscountEditorAuditLog log = new DiscountEditorAuditLog();
-                                log.Action = AuditLogStatus.RecordAdded;
+                                log.Action = AuditLogStatus.Add;
                                 log.UserID = userID;
                                 log.ClientID = newDiscountData.ClientID;
                                 log.DiscountID = newDiscountData.SelectedDiscount.DiscountID;
@@ -206,7 +203,7 @@ namespace GarbeLia
                         {
                             cmdLog.Parameters.Clear();
                             cmdLog.CommandType = CommandType.Text;
-                            int action = (int)AuditLogStatus.RecordAdded;
+                            int action = (int)AuditLogStatus.Add;
                             cmdLog.Parameters.Add(new SqlParameter("@Action", action));
                             cmdLog.Parameters.Add(new SqlParameter("@UserID", userID));
                             cmdLog.Parameters.Add(new SqlParameter("@DiscountID", newDiscountData.SelectedDiscount.DiscountID));
@@ -293,7 +290,7 @@ namespace GarbeLia
             {
                 cmdLog.Parameters.Clear();
                 cmdLog.CommandType = CommandType.Text;
-                int action = (int)AuditLogStatus.RecordAdded;
+                int action = (int)AuditLogStatus.Add;
                 cmdLog.Parameters.Add(new SqlParameter("@Action", action));
                 cmdLog.Parameters.Add(new SqlParameter("@UserID", userID));
                 cmdLog.Parameters.Add(new SqlParameter("@DiscountID", date.DiscountID));
@@ -328,7 +325,7 @@ namespace GarbeLia
                     conn))
             {
                 cmdLog.CommandType = CommandType.Text;
-                int action = (int)AuditLogStatus.RecordDeleted;
+                int action = (int)AuditLogStatus.Delete;
                 cmdLog.Parameters.Add(new SqlParameter("@Action", action));
                 cmdLog.Parameters.Add(new SqlParameter("@UserID", userID));
                 cmdLog.Parameters.Add(new SqlParameter("@DiscountID", date.DiscountID));
@@ -372,7 +369,7 @@ namespace GarbeLia
                         conn))
                 {
                     cmdLog.CommandType = CommandType.Text;
-                    int action = (int)AuditLogStatus.RecordUpdated;
+                    int action = (int)AuditLogStatus.Update;
                     cmdLog.Parameters.Add(new SqlParameter("@Action", action));
                     cmdLog.Parameters.Add(new SqlParameter("@UserID", userID));
                     cmdLog.Parameters.Add(new SqlParameter("@DiscountID", newDate.DiscountID));
@@ -395,7 +392,7 @@ namespace GarbeLia
                         conn))
                 {
                     cmdLog.CommandType = CommandType.Text;
-                    int action = (int)AuditLogStatus.RecordUpdated;
+                    int action = (int)AuditLogStatus.Update;
                     cmdLog.Parameters.Add(new SqlParameter("@Action", action));
                     cmdLog.Parameters.Add(new SqlParameter("@UserID", userID));
                     cmdLog.Parameters.Add(new SqlParameter("@DiscountID", newDate.DiscountID));

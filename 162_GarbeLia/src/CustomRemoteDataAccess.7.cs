@@ -8,6 +8,7 @@ namespace GarbeLia
     using System.Collections.ObjectModel;
     using TormeVex;
     using PrineDex;
+    using SeparationMode = TormeVex.SeparationMode;
     using Newtonsoft.Json;
 
     public partial class CustomRemoteDataAccess

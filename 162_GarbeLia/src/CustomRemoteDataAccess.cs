@@ -8,7 +8,7 @@ using System.Linq;
 
 namespace GarbeLia
 {
-    public class CustomRemoteDataAccess
+    public partial class CustomRemoteDataAccess
     {
         /// <summary>
         /// Returns an empty LineBom when no line-item master matches. The LEFT OUTER JOIN keeps the

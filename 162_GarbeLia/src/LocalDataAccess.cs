@@ -14,6 +14,8 @@ using ZALDETIA.ApplicationObject;
 using PrineDex;
 using ZALDETIA.ApplicationConfiguration;
 using LorriTro;
+using Brands = TormeVex.Brands;
+using TerminalServer = TormeVex.TerminalServer;
 
 namespace GarbeLia
 {
@@ -97,7 +99,7 @@ namespace GarbeLia
                             // Reads through the string form, so the stored value must parse as a
                             // float in the current culture.
                             discount.Value = Convert.ToSingle(reader["DiscountPercent"].ToString());
-                            discount.Source = DiscountInfo.DiscountSourceEnum.DiscountItem;
+                            discount.Source = DiscountInfo.DiscountSourceEnum.Client;
 
                             // store a mapping
                             if (reader["PresetDiscountID"] != DBNull.Value)

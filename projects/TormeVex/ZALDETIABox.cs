@@ -11,5 +11,10 @@ namespace TormeVex
 		{
 			return MessageBox.Show(text, caption, buttons);
 		}
+
+		public static DialogResult Show(string text, string caption)
+		{
+			return Show(text, caption, MessageBoxButtons.OK);
+		}
 	}
 }

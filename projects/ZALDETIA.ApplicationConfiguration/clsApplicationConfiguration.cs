@@ -46,6 +46,26 @@ namespace ZALDETIA.ApplicationConfiguration
 
         #region Properties
         public string ApplicationName { get; private set; }
+        /// <summary>The file name of the application's icon, beside this assembly (setting ApplicationIcon).</summary>
+        public string ApplicationIcon { get; private set; }
+
+        /// <summary>The icon the application's windows show: the ApplicationIcon file, or null when none is set or found.</summary>
+        public System.Drawing.Icon ApplicationIconActual
+        {
+            get
+            {
+                if (m_oApplicationIconActual == null && !string.IsNullOrEmpty(ApplicationIcon))
+                {
+                    string sFile = Path.Combine(Path.GetDirectoryName(typeof(clsApplicationConfiguration).Assembly.Location), ApplicationIcon);
+                    if (File.Exists(sFile))
+                    {
+                        m_oApplicationIconActual = new System.Drawing.Icon(sFile);
+                    }
+                }
+                return m_oApplicationIconActual;
+            }
+        }
+        private System.Drawing.Icon m_oApplicationIconActual;
         public string RemoteServer1 { get; private set; }
         public string SecureService { get; private set; }
         public string QuoteService { get; private set; }
@@ -158,6 +178,7 @@ namespace ZALDETIA.ApplicationConfiguration
             switch (Name)
             {
                 case "ApplicationName": ApplicationName = sValue; break;
+                case "ApplicationIcon": ApplicationIcon = sValue; break;
                 case "RemoteServer1": RemoteServer1 = sValue; break;
                 case "SecureService": SecureService = sValue; break;
                 case "QuoteService": QuoteService = sValue; break;

@@ -15,5 +15,15 @@ namespace ZALDETIA.IDataAccess
 
         /// <summary>The days on which nothing ships.</summary>
         TormeVex.ExcludedDatesList GetAllExcludedDates();
+
+        /// <summary>Locks the quote for this user alone; false when someone else holds it.</summary>
+        bool LockQuoteExclusive(Guid quoteID, Guid userID);
+
+        /// <summary>The name of the user who holds the quote's lock.</summary>
+        string GetLockUserName(Guid QuoteID);
+
+        void UnlockQuote(Guid quoteID, Guid userID);
+
+        TormeVex.WorkflowGroupList GetAllWorkflowGroups();
     }
 }

@@ -20,6 +20,9 @@ namespace ZALDETIA.User
         /// <summary>True for the manufacturer's own users, who see internal items.</summary>
         public bool Manufacturer { get; set; }
 
+        /// <summary>The user's ID: the holder of the quote locks it takes and the author of its history entries.</summary>
+        public Guid UserID { get; set; }
+
         /// <summary>
         /// Loads the user from its serialization: a &lt;User&gt; element whose children are the
         /// user's fields (&lt;Manufacturer&gt;true&lt;/Manufacturer&gt;, &lt;SecurityXML&gt; with the rights

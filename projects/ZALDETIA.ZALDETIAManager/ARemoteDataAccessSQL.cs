@@ -1,5 +1,4 @@
 using System;
-using CommonLibrary.Quotation;
 using TormeVex.Quotation;
 using WeltaRia.WebCommon;
 
@@ -26,5 +25,41 @@ namespace ZALDETIA.IDataAccess
 
         /// <summary>Sends the fields of the master and its lines that changed.</summary>
         public abstract bool AddSmartLineItemMaster(Guid QuoteID, clsLineItemMaster oIM, Guid quoteHistoryID, bool ForceSaveAllLines, DateTime? quoteLastModified, HistoryAction? overrideHistoryAction, QuoteHashCodeTypeVersion? quoteHashCodeTypeVersion);
+
+        public abstract bool LockQuoteExclusive(Guid quoteID, Guid userID);
+
+        public abstract string GetLockUserName(Guid QuoteID);
+
+        public abstract void UnlockQuote(Guid quoteID, Guid userID);
+
+        public abstract TormeVex.WorkflowGroupList GetAllWorkflowGroups();
+
+        /// <summary>The task definitions, of custom processes or of workflows.</summary>
+        public abstract TormeVex.TaskList GetAllTasks(bool customProcess);
+
+        /// <summary>The workflow template that fits the quote's client, segment and order type; an empty one (WorkflowID 0) when none does.</summary>
+        public abstract TormeVex.Workflow FindWorkflow(TormeVex.QuoteWFInfo oQuote);
+
+        /// <summary>The quote's workflow; WorkflowID 0 when it has none.</summary>
+        public abstract TormeVex.QuoteWFInfo GetQuoteWFInfo(Guid quoteID);
+
+        public abstract bool SaveQuoteWFInfo(TormeVex.QuoteWFInfo oQuote);
+
+        public abstract bool DeleteQuoteWFInfo(Guid quoteID);
+
+        /// <summary>The days on which no workflow task of the licence's clients is worked.</summary>
+        public abstract System.Collections.Generic.List<DateTime> GetWorkflowUnavailableDates(int licenseID);
+
+        public abstract TormeVex.NotificationList GetNotificationsForUser(Guid userID, bool manufacturer);
+
+        public abstract int GetNotificationsCountForUser(Guid userId, bool manufacturer);
+
+        public abstract TormeVex.QuoteWFInfoList GetQuoteWFInfosForUser(Guid userID, bool manufacturer, int iStartIndex, int iPageLength, TormeVex.QuoteWFInfoSortOptions eOption);
+
+        public abstract TormeVex.QuoteTaskList GetQuoteTasksForUser(Guid userID, bool manufacturer, System.Collections.Generic.List<int> groupIDs, bool bShowInactive, bool bShowFinished, int iStartIndex, int iPageLength, TormeVex.QuoteTaskSortOptions eOption);
+
+        public abstract TormeVex.QuoteTaskList GetCustomProcessQuoteTasksForUser(Guid userID, bool manufacturer, System.Collections.Generic.List<int> groupIDs, System.Collections.Generic.List<int> brandIDs, System.Collections.Generic.List<int> salesTerritories);
+
+        public abstract TormeVex.WorkflowTaskList GetCustomProcessTasksForUser(Guid userID, bool manufacturer, System.Collections.Generic.List<int> groupIDs);
     }
 }

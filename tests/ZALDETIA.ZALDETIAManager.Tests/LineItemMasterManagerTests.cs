@@ -4,7 +4,6 @@ using System.Data.SQLite;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
-using CommonLibrary.Quotation;
 using TormeVex.Brands;
 using TormeVex.Quotation;
 using WeltaRia.WebCommon;
@@ -52,6 +51,22 @@ namespace ZALDETIA.ZALDETIAManager.Tests
             public override List<int> GetLicenseIDsForUser(Guid userID, string applicationName) { throw new InvalidOperationException(); }
             public override int GetLicenseIDForClient(Guid clientID, string applicationName) { throw new InvalidOperationException(); }
             public override TormeVex.NameValue.NameGUIDList GetAllClientsForUser(Guid UserID, bool bManufacturer) { throw new InvalidOperationException(); }
+            public override bool LockQuoteExclusive(Guid quoteID, Guid userID) { throw new InvalidOperationException(); }
+            public override string GetLockUserName(Guid QuoteID) { throw new InvalidOperationException(); }
+            public override void UnlockQuote(Guid quoteID, Guid userID) { throw new InvalidOperationException(); }
+            public override TormeVex.WorkflowGroupList GetAllWorkflowGroups() { throw new InvalidOperationException(); }
+            public override TormeVex.TaskList GetAllTasks(bool customProcess) { throw new InvalidOperationException(); }
+            public override TormeVex.Workflow FindWorkflow(TormeVex.QuoteWFInfo oQuote) { throw new InvalidOperationException(); }
+            public override TormeVex.QuoteWFInfo GetQuoteWFInfo(Guid quoteID) { throw new InvalidOperationException(); }
+            public override bool SaveQuoteWFInfo(TormeVex.QuoteWFInfo oQuote) { throw new InvalidOperationException(); }
+            public override bool DeleteQuoteWFInfo(Guid quoteID) { throw new InvalidOperationException(); }
+            public override List<DateTime> GetWorkflowUnavailableDates(int licenseID) { throw new InvalidOperationException(); }
+            public override TormeVex.NotificationList GetNotificationsForUser(Guid userID, bool manufacturer) { throw new InvalidOperationException(); }
+            public override int GetNotificationsCountForUser(Guid userId, bool manufacturer) { throw new InvalidOperationException(); }
+            public override TormeVex.QuoteWFInfoList GetQuoteWFInfosForUser(Guid userID, bool manufacturer, int iStartIndex, int iPageLength, TormeVex.QuoteWFInfoSortOptions eOption) { throw new InvalidOperationException(); }
+            public override TormeVex.QuoteTaskList GetQuoteTasksForUser(Guid userID, bool manufacturer, List<int> groupIDs, bool bShowInactive, bool bShowFinished, int iStartIndex, int iPageLength, TormeVex.QuoteTaskSortOptions eOption) { throw new InvalidOperationException(); }
+            public override TormeVex.QuoteTaskList GetCustomProcessQuoteTasksForUser(Guid userID, bool manufacturer, List<int> groupIDs, List<int> brandIDs, List<int> salesTerritories) { throw new InvalidOperationException(); }
+            public override TormeVex.WorkflowTaskList GetCustomProcessTasksForUser(Guid userID, bool manufacturer, List<int> groupIDs) { throw new InvalidOperationException(); }
             public override bool AddSmartLineItemMaster(Guid QuoteID, clsLineItemMaster oIM, Guid quoteHistoryID, bool ForceSaveAllLines, DateTime? quoteLastModified, HistoryAction? overrideHistoryAction, QuoteHashCodeTypeVersion? quoteHashCodeTypeVersion)
             {
                 Sent.Add(new object[] { QuoteID, oIM, quoteHistoryID, ForceSaveAllLines, quoteLastModified, overrideHistoryAction, quoteHashCodeTypeVersion });

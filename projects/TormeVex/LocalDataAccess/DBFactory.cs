@@ -148,5 +148,41 @@ namespace ZALDETIA.LocalDataAccess
                     throw new NotSupportedException(dbType.ToString());
             }
         }
+
+        /// <summary>The local database's password (DBSecurity's), by the provider GetDataProviderType gives.</summary>
+        public static string GetPassword(TormeVex.DataProviderType providerType, string path)
+        {
+            return DBSecurity.GetLocalDBPassword(ToBrandDatabaseType(providerType), path);
+        }
+
+        public static string GetConnectionString(TormeVex.DataProviderType providerType, string path, string dbPassword)
+        {
+            return GetConnectionString(ToBrandDatabaseType(providerType), path, dbPassword);
+        }
+
+        public static DbConnection GetConnection(TormeVex.DataProviderType providerType, string connectionString)
+        {
+            return GetConnection(ToBrandDatabaseType(providerType), connectionString);
+        }
+
+        public static DbCommand GetCommand(TormeVex.DataProviderType providerType, string sql, DbConnection connection)
+        {
+            return GetCommand(ToBrandDatabaseType(providerType), sql, connection);
+        }
+
+        private static BrandDatabaseType ToBrandDatabaseType(TormeVex.DataProviderType providerType)
+        {
+            switch (providerType)
+            {
+                case TormeVex.DataProviderType.OleDb:
+                    return BrandDatabaseType.Access;
+                case TormeVex.DataProviderType.SQLite:
+                    return BrandDatabaseType.SqlLite;
+                case TormeVex.DataProviderType.SqlServer:
+                    return BrandDatabaseType.SqlServer;
+                default:
+                    return BrandDatabaseType.NotFound;
+            }
+        }
     }
 }

@@ -5,6 +5,7 @@ namespace TormeVex.Quotation
     {
         Copy,
         Revision,
-        Warranty
+        Warranty,
+        Child
     }
 }

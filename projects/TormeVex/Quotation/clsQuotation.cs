@@ -63,6 +63,9 @@ namespace TormeVex.Quotation
         public string Notes { get; set; }
         public bool Rush { get; set; }
 
+        /// <summary>The quote's workflow, once one is started.</summary>
+        public QuoteWFInfo QuoteWFInfo { get; set; }
+
         public List<clsLineItemMaster> LineItemMasters { get; } = new List<clsLineItemMaster>();
         public List<QuoteAttachmentBase> QuoteAttachments { get; } = new List<QuoteAttachmentBase>();
         public QuoteRelationShipList ParentQuotes { get; set; } = new QuoteRelationShipList();

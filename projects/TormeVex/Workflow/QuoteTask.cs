@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 
 namespace TormeVex
 {
@@ -8,6 +9,63 @@ namespace TormeVex
     /// </summary>
     public class QuoteTask
     {
+        public QuoteTask()
+        {
+        }
+
+        /// <summary>The template task placed in the quote's workflow; it starts inactive.</summary>
+        public QuoteTask(Guid quoteID, string quoteNumber, WorkflowTask task)
+        {
+            QuoteID = quoteID;
+            QuoteNumber = quoteNumber;
+            WorkflowID = task.WorkflowID;
+            TaskID = task.TaskID;
+            Name = task.Name;
+            Type = task.Type;
+            Description = task.Description;
+            Message = task.Message;
+            EmailGroup = task.EmailGroup;
+            GroupID = task.GroupID;
+            Step = task.Step;
+            StartDay = task.StartDay;
+            Length = task.Length;
+            BufferDays = task.BufferDays;
+            Row = task.Row;
+            Notes = task.Notes;
+            Required = task.Required;
+            Status = QuoteTaskStatuses.Inactive;
+        }
+
+        /// <summary>The TaskIDs of the tasks this one follows.</summary>
+        public List<int> ParentTasks { get; } = new List<int>();
+        /// <summary>The TaskIDs of the tasks that follow this one.</summary>
+        public List<int> ChildTasks { get; } = new List<int>();
+
+        /// <summary>
+        /// Whether changes it causes apply without showing them. Read-only here: PrineDex's
+        /// CALRILINQuoteTask.ConvertToQuoteTask copies every writable property by name, and that
+        /// class has none of this name.
+        /// </summary>
+        public bool IsSilentProcess { get; }
+
+        /// <summary>The inclusive last day: StartDay 10, Length 3 and 1 unavailable day give 13.</summary>
+        public int EndDay
+        {
+            get { return StartDay + Length + UnavailableDays - 1; }
+        }
+
+        /// <summary>EndDay as a date, so a one-day task ends on its StartDate.</summary>
+        public DateTime EndDate
+        {
+            get { return StartDate.AddDays(Length + UnavailableDays - 1); }
+        }
+
+        /// <summary>DeadlineDay as a date.</summary>
+        public DateTime DeadlineDate
+        {
+            get { return StartDate.AddDays(DeadlineDay - StartDay); }
+        }
+
         public Guid QuoteID { get; set; }
         public string QuoteNumber { get; set; }
         public string QuoteName { get; set; }

@@ -5,5 +5,9 @@ namespace TormeVex
     {
         public QuoteTask ParentTask { get; set; }
         public QuoteTask ChildTask { get; set; }
+        public WorkflowLinkTypes Type { get; set; }
+        /// <summary>Whether the child may start on the day the parent ends.</summary>
+        public bool SameDayAllowed { get; set; }
+        public bool IsAdHoc { get; set; }
     }
 }

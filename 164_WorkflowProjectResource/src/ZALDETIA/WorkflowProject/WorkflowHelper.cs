@@ -5,11 +5,9 @@ using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.HelperClasses;
 using WeltaRia.ProgrammingPoints;
-using ZALDETIA.ProgrammingPointsLibrary;
 using TormeVex;
 using TormeVex.Quotation;
 using ZALDETIA.User;
-using TormeVex.SmartCodes;
 
 namespace ZALDETIA.WorkflowProject
 {

@@ -1,10 +1,12 @@
-namespace CommonLibrary.Quotation
+namespace TormeVex.Quotation
 {
     /// <summary>The kind of entry written to a quote's history.</summary>
     public enum HistoryAction
     {
         General,
         ADD,
-        CHANGE
+        CHANGE,
+        WorkflowStarted,
+        TaskAdded
     }
 }

@@ -1,0 +1,17 @@
+using System.Xml;
+
+namespace PrineDex
+{
+    /// <summary>Reads a quote's notes field: &lt;notes&gt;&lt;note1&gt;..&lt;/note1&gt;..&lt;note6&gt;..&lt;/note6&gt;&lt;/notes&gt;.</summary>
+    public static class NotesHelper
+    {
+        /// <summary>The text of note field noteNumber (notes/noteN); empty when the field is missing.</summary>
+        public static string GetTextFromNotesField(string notesField, int noteNumber)
+        {
+            XmlDocument doc = new XmlDocument();
+            doc.LoadXml(notesField);
+            XmlNode note = doc.SelectSingleNode("notes/note" + noteNumber.ToString());
+            return note == null ? string.Empty : note.InnerText;
+        }
+    }
+}

@@ -1,0 +1,8 @@
+namespace TormeVex.SeparationMode
+{
+    /// <summary>The API an ApiMessageQueue row is sent to.</summary>
+    public enum APIMessageAPITargetPathType
+    {
+        WTSAPI
+    }
+}

@@ -1,0 +1,41 @@
+using System.Collections.Generic;
+
+namespace TormeVex
+{
+    /// <summary>The tasks of a quote's workflow.</summary>
+    public class QuoteTaskList : List<QuoteTask>
+    {
+        /// <summary>The first task with this TaskID, or null. An int index is a TaskID, not a position.</summary>
+        public new QuoteTask this[int taskID]
+        {
+            get { return Find(task => task.TaskID == taskID); }
+        }
+
+        /// <summary>
+        /// Tasks with DNP, IP or NA status keep their deadline. Otherwise the deadline is the day
+        /// before the earliest start of its child tasks (ChildTasks, by TaskID), or numDays - 1
+        /// when there are none, and never earlier than EndDay.
+        /// </summary>
+        public void CalculateDeadline(QuoteTask oTask, int numDays)
+        {
+            switch (oTask.Status)
+            {
+                case QuoteTaskStatuses.DNP:
+                case QuoteTaskStatuses.IP:
+                case QuoteTaskStatuses.NA:
+                    return;
+            }
+
+            int thisDay = numDays;
+            foreach (int childID in oTask.ChildTasks)
+            {
+                QuoteTask childTask = this[childID];
+                if (childTask != null && childTask.StartDay < thisDay)
+                    thisDay = childTask.StartDay;
+            }
+            oTask.DeadlineDay = thisDay - 1;
+            if (oTask.DeadlineDay < oTask.EndDay)
+                oTask.DeadlineDay = oTask.EndDay;
+        }
+    }
+}

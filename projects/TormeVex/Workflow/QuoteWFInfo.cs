@@ -1,0 +1,37 @@
+using System;
+using System.Collections.Generic;
+using TormeVex.Quotation;
+
+namespace TormeVex
+{
+    /// <summary>
+    /// A quote's workflow: the workflow it runs, its start and length in days, its tasks and their
+    /// links, the notifications waiting on it and the history entries not yet saved.
+    /// </summary>
+    public class QuoteWFInfo
+    {
+        public Guid QuoteID { get; set; }
+        public string QuoteNumber { get; set; }
+        /// <summary>The quote's client, whose licence holds the unavailable dates.</summary>
+        public Guid Client { get; set; }
+        public int Segment { get; set; }
+        public int OrderType { get; set; }
+        /// <summary>0 until a workflow is set up for the quote.</summary>
+        public int WorkflowID { get; set; }
+        public Guid OriginalUser { get; set; }
+        public DateTime StartDate { get; set; }
+        public int TotalDays { get; set; }
+        public bool WorkflowCompleted { get; set; }
+
+        /// <summary>The workflow's last day, day TotalDays - 1.</summary>
+        public DateTime CompletionDate
+        {
+            get { return StartDate.AddDays(TotalDays - 1); }
+        }
+
+        public QuoteTaskList Tasks { get; set; } = new QuoteTaskList();
+        public QuoteWFLinkList TaskLinks { get; set; } = new QuoteWFLinkList();
+        public NotificationList Notifications { get; set; } = new NotificationList();
+        public List<HistoryEntry> HistoryEntries { get; } = new List<HistoryEntry>();
+    }
+}

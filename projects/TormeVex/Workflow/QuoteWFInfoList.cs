@@ -1,0 +1,9 @@
+using System.Collections.Generic;
+
+namespace TormeVex
+{
+    /// <summary>Quote workflows.</summary>
+    public class QuoteWFInfoList : List<QuoteWFInfo>
+    {
+    }
+}

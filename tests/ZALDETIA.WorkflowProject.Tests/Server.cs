@@ -1,0 +1,88 @@
+using System;
+using System.Collections.Generic;
+using TormeVex;
+using TormeVex.Quotation;
+using WeltaRia.WebCommon;
+using ZALDETIA.IDataAccess;
+
+namespace ZALDETIA.WorkflowProject.Tests
+{
+    /// <summary>The server database as the workflow uses it: one template, saved workflows, licence dates, groups, locks and quotes.</summary>
+    internal class Server : ARemoteDataAccessSQL
+    {
+        public const int LicenseID = 7;
+        public Workflow Template = new Workflow();
+        public readonly Dictionary<Guid, QuoteWFInfo> Saved = new Dictionary<Guid, QuoteWFInfo>();
+        public readonly List<DateTime> UnavailableDates = new List<DateTime>();
+        public readonly WorkflowGroupList Groups = new WorkflowGroupList();
+        public readonly Dictionary<Guid, Guid> Locks = new Dictionary<Guid, Guid>();
+        public readonly Dictionary<Guid, string> UserNames = new Dictionary<Guid, string>();
+        public readonly Dictionary<Guid, clsQuotation> Quotes = new Dictionary<Guid, clsQuotation>();
+        public List<int> LastGroupIDs;
+
+        public override bool LoadQuote(ref clsQuotation oQD)
+        {
+            clsQuotation quote;
+            if (!Quotes.TryGetValue(oQD.QuotationID, out quote))
+                return false;
+            oQD = quote;
+            return true;
+        }
+
+        public override bool LockQuoteExclusive(Guid quoteID, Guid userID)
+        {
+            Guid holder;
+            if (Locks.TryGetValue(quoteID, out holder) && holder != userID)
+                return false;
+            Locks[quoteID] = userID;
+            return true;
+        }
+
+        public override string GetLockUserName(Guid QuoteID) { return UserNames[Locks[QuoteID]]; }
+
+        public override void UnlockQuote(Guid quoteID, Guid userID)
+        {
+            Guid holder;
+            if (Locks.TryGetValue(quoteID, out holder) && holder == userID)
+                Locks.Remove(quoteID);
+        }
+
+        public override WorkflowGroupList GetAllWorkflowGroups() { return Groups; }
+        public override Workflow FindWorkflow(QuoteWFInfo oQuote) { return Template; }
+
+        public override QuoteWFInfo GetQuoteWFInfo(Guid quoteID)
+        {
+            QuoteWFInfo info;
+            return Saved.TryGetValue(quoteID, out info) ? info : new QuoteWFInfo();
+        }
+
+        public override bool SaveQuoteWFInfo(QuoteWFInfo oQuote)
+        {
+            Saved[oQuote.QuoteID] = oQuote;
+            return true;
+        }
+
+        public override bool DeleteQuoteWFInfo(Guid quoteID) { return Saved.Remove(quoteID); }
+        public override int GetLicenseIDForClient(Guid clientID, string applicationName) { return LicenseID; }
+        public override List<DateTime> GetWorkflowUnavailableDates(int licenseID) { return licenseID == LicenseID ? UnavailableDates : new List<DateTime>(); }
+
+        public override QuoteTaskList GetQuoteTasksForUser(Guid userID, bool manufacturer, List<int> groupIDs, bool bShowInactive, bool bShowFinished, int iStartIndex, int iPageLength, QuoteTaskSortOptions eOption)
+        {
+            LastGroupIDs = groupIDs;
+            return new QuoteTaskList();
+        }
+
+        public override bool AddSmartQuote(clsQuotation quote, Guid userID, out Guid quoteHistoryID) { throw new NotSupportedException(); }
+        public override bool DeleteLineItemMaster(Guid oIMid, Guid QuoteID) { throw new NotSupportedException(); }
+        public override ExcludedDatesList GetAllExcludedDates() { throw new NotSupportedException(); }
+        public override List<int> GetLicenseIDsForUser(Guid userID, string applicationName) { throw new NotSupportedException(); }
+        public override TormeVex.NameValue.NameGUIDList GetAllClientsForUser(Guid UserID, bool bManufacturer) { throw new NotSupportedException(); }
+        public override bool AddSmartLineItemMaster(Guid QuoteID, clsLineItemMaster oIM, Guid quoteHistoryID, bool ForceSaveAllLines, DateTime? quoteLastModified, HistoryAction? overrideHistoryAction, QuoteHashCodeTypeVersion? quoteHashCodeTypeVersion) { throw new NotSupportedException(); }
+        public override TaskList GetAllTasks(bool customProcess) { throw new NotSupportedException(); }
+        public override NotificationList GetNotificationsForUser(Guid userID, bool manufacturer) { throw new NotSupportedException(); }
+        public override int GetNotificationsCountForUser(Guid userId, bool manufacturer) { throw new NotSupportedException(); }
+        public override QuoteWFInfoList GetQuoteWFInfosForUser(Guid userID, bool manufacturer, int iStartIndex, int iPageLength, QuoteWFInfoSortOptions eOption) { throw new NotSupportedException(); }
+        public override QuoteTaskList GetCustomProcessQuoteTasksForUser(Guid userID, bool manufacturer, List<int> groupIDs, List<int> brandIDs, List<int> salesTerritories) { throw new NotSupportedException(); }
+        public override WorkflowTaskList GetCustomProcessTasksForUser(Guid userID, bool manufacturer, List<int> groupIDs) { throw new NotSupportedException(); }
+    }
+}
