@@ -3,10 +3,14 @@ using System.Collections.Generic;
 
 namespace WeltaRia
 {
-    /// <summary>A window of a product selection: its panes and its grille application and pattern.</summary>
+    /// <summary>
+    /// A window of a product selection: its question groups, its panes and its grille
+    /// application and pattern.
+    /// </summary>
     public abstract class AWindow
     {
         public Guid ID { get; set; } = Guid.NewGuid();
+        public QuestionGroupList QuestionGroups { get; } = new QuestionGroupList();
         public List<Glass> glass { get; } = new List<Glass>();
         public AGrilleApp Grilleapp { get; set; }
         public AGrillePattern Grillepattern { get; set; }

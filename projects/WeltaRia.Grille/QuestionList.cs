@@ -5,6 +5,12 @@ namespace WeltaRia
 {
     public class QuestionList : List<Question>, ICloneable
     {
+        /// <summary>The question with this back-end name, or null.</summary>
+        public Question this[string BackendName]
+        {
+            get { return Find(question => question.BackendName == BackendName); }
+        }
+
         /// <summary>A list of copies of the questions.</summary>
         public object Clone()
         {

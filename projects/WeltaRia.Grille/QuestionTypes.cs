@@ -5,6 +5,8 @@ namespace WeltaRia
         PickList,
         MultiPickList,
         Numeric,
-        TextBox
+        TextBox,
+        Generic,
+        Wall
     }
 }

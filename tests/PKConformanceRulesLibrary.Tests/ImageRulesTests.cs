@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Drawing;
@@ -29,15 +30,26 @@ namespace PKConformanceRulesLibrary.Tests
             return new PKEnvironment { PKImagesPath = path ?? images, ParadigmPlusConnectionString = "Data Source=pk.sdf" };
         }
 
+        private class TestWindow : AWindow
+        {
+            public override void GrilleAppChange() { }
+            public override void GrillePatternChange() { }
+        }
+
+        private class TestGroup : AWindowGroup
+        {
+            public override ArrayList GetPrimeContainers() { return new ArrayList(); }
+        }
+
         private static AWindowGroup Group(params Question[] questions)
         {
             QuestionGroup qg = new QuestionGroup();
             qg.Questions.AddRange(questions);
-            AWindow window = new AWindow();
+            AWindow window = new TestWindow();
             window.QuestionGroups.Add(qg);
             AWindowset set = new AWindowset();
             set.Windows.Add(window);
-            AWindowGroup group = new AWindowGroup();
+            AWindowGroup group = new TestGroup();
             group.WindowSets.Add(set);
             return group;
         }

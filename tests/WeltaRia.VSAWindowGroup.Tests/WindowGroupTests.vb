@@ -128,7 +128,7 @@ Public Class WindowGroupTests
         Dim overall As New QuestionGroup With {.BackendName = "Overall Dimensions"}
         overall.Questions.Add(New Question With {.BackendName = "Overall Width", .Visible = True})
         overall.Questions.Add(New Question With {.BackendName = "Overall Height", .Visible = True})
-        overall.Questions.Add(New Question With {.BackendName = "Overall Rough Opening Width"})
+        overall.Questions.Add(New Question With {.BackendName = "Overall Rough Opening Width", .Visible = False})
         Dim mullWrapping As New TestWrapping
         mullWrapping.QuestionGroups.Add(overall)
         Dim group As New ProductWindowGroup With {.LibraryObject = library, .DataAccess = New TestDataAccess}

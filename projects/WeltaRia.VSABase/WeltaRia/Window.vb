@@ -2,6 +2,7 @@
 Namespace Global.WeltaRia
 
     Public Class Window
+        Inherits AWindow
 
         Public Property ParentWindowset As AWindowset
 
@@ -9,7 +10,13 @@ Namespace Global.WeltaRia
 
         Public Property SeriesName As String
 
-        Public ReadOnly Property QuestionGroups As New QuestionGroupList
+        ''' <summary>The program's own grille logic is not here.</summary>
+        Public Overrides Sub GrilleAppChange()
+        End Sub
+
+        ''' <summary>The program's own grille logic is not here.</summary>
+        Public Overrides Sub GrillePatternChange()
+        End Sub
 
     End Class
 

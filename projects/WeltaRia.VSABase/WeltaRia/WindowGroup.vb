@@ -9,6 +9,11 @@ Namespace Global.WeltaRia
         ''' <summary>The limitations the program's own checks found for this group.</summary>
         Public ReadOnly Property InclusionLimitations As New LimitationList
 
+        ''' <summary>The program's own drawing is not here: an empty drawing.</summary>
+        Public Overrides Function GetPrimeContainers() As ArrayList
+            Return New ArrayList
+        End Function
+
         Public Overridable Function GetAvailableDrawings() As DrawingSectionList
             Return New DrawingSectionList
         End Function

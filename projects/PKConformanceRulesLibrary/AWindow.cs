@@ -1,9 +1,0 @@
-using System.Collections.Generic;
-
-namespace WeltaRia
-{
-    public class AWindow
-    {
-        public List<QuestionGroup> QuestionGroups { get; } = new List<QuestionGroup>();
-    }
-}

@@ -1,9 +1,0 @@
-using System.Collections.Generic;
-
-namespace WeltaRia
-{
-    public class AWindowset
-    {
-        public List<AWindow> Windows { get; } = new List<AWindow>();
-    }
-}

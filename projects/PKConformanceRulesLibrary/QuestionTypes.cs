@@ -1,8 +1,0 @@
-namespace WeltaRia
-{
-    public enum QuestionTypes
-    {
-        Generic,
-        Wall
-    }
-}

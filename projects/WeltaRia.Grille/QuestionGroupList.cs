@@ -1,0 +1,22 @@
+using System.Collections.Generic;
+
+namespace WeltaRia
+{
+    public class QuestionGroupList : List<QuestionGroup>
+    {
+        /// <summary>The group with this back-end name, or null.</summary>
+        public QuestionGroup this[string BackendName]
+        {
+            get { return Find(group => group.BackendName == BackendName); }
+        }
+
+        /// <summary>Copies of the groups, so that a calculation on them leaves these unchanged.</summary>
+        public QuestionGroupList Clone()
+        {
+            QuestionGroupList copy = new QuestionGroupList();
+            foreach (QuestionGroup group in this)
+                copy.Add(group.Clone());
+            return copy;
+        }
+    }
+}
