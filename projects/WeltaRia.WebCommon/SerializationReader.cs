@@ -133,6 +133,18 @@ namespace WeltaRia.WebCommon
             return count < 0 ? null : ReadBytes(count);
         }
 
+        /// <summary>Reads what SerializationWriter.Write(int[]) wrote; null stays null.</summary>
+        public int[] ReadInt32Array()
+        {
+            int count = ReadInt32();
+            if (count < 0)
+                return null;
+            int[] values = new int[count];
+            for (int i = 0; i < count; i++)
+                values[i] = ReadInt32();
+            return values;
+        }
+
         public static string GetVersionMismatchMessage()
         {
             return "The binary data was written by another version of this type and cannot be read.";

@@ -158,6 +158,19 @@ namespace WeltaRia.WebCommon
                 throw new NotSupportedException("WriteObject cannot write a " + value.GetType().Name + ".");
         }
 
+        /// <summary>An int array as its length (-1 for null) and items.</summary>
+        public void Write(int[] values)
+        {
+            if (values == null)
+            {
+                Write(-1);
+                return;
+            }
+            Write(values.Length);
+            foreach (int value in values)
+                Write(value);
+        }
+
         /// <summary>A byte array as its length (-1 for null) and bytes.</summary>
         public void WriteTypedArray(byte[] values)
         {

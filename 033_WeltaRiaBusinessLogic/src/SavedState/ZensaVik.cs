@@ -1,8 +1,6 @@
 using System;
 using System.Collections.Generic;
-using WeltaRia.CommonLibrary.User;
 using WeltaRia.WebCommon;
-using WeltaRia.WindowClassLibrary;
 using System.Globalization;
 
 namespace WeltaRia.BusinessLogic.SavedState

@@ -1,0 +1,26 @@
+using System.Collections.Generic;
+
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>
+    /// A section of the configurator's questions.
+    /// </summary>
+    public class QuestionSectionInformation
+    {
+        public List<QuestionInformation> SubQuestions { get; set; }
+
+        /// <summary>
+        /// The questions of all sections in display order; breakout questions are not included.
+        /// </summary>
+        public static IEnumerable<QuestionInformation> EnumerateQuestions(IEnumerable<QuestionSectionInformation> sections)
+        {
+            foreach (QuestionSectionInformation section in sections)
+            {
+                if (section.SubQuestions == null)
+                    continue;
+                foreach (QuestionInformation question in section.SubQuestions)
+                    yield return question;
+            }
+        }
+    }
+}
