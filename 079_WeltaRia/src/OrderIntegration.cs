@@ -116,7 +116,7 @@ namespace WeltaRia
 					oOutputLine.UnitPrice = oLine.CustomerPrice.ToString("#0.00");
 
 					// UOM comes from the Custom Product Entry form
-					if (oLine.ConfiguratorType == ConfiguratorTypes.CustomProduct 
+					if (oLine.ConfiguratorType == ConfiguratorTypes.CustomLineItem 
 						&& ((string)oLine.ExtraFields[0]).Length > 0)
 					{
 						oOutputLine.UOM = (string)oLine.ExtraFields[0];

@@ -1,6 +1,4 @@
 using System.Xml.Serialization;
-using ZALDETIA.SystemPlatform;
-using ZALDETIA.Services;
 
 
 namespace WeltaRia {

@@ -28,5 +28,34 @@ namespace TormeVex
             ContactPhone = ShipPhone;
             ContactEmail = ShipEmail;
         }
+
+        /// <summary>
+        /// The contact as XML: a ClientsStruct element with an attribute per field that is set, and a
+        /// BrandDiscounts child as BrandDiscountList.LoadSerialization reads it.
+        /// </summary>
+        public string GetSerialization()
+        {
+            System.Xml.XmlDocument doc = new System.Xml.XmlDocument();
+            System.Xml.XmlElement root = doc.CreateElement("ClientsStruct");
+            doc.AppendChild(root);
+            foreach (System.Reflection.FieldInfo field in GetType().GetFields())
+            {
+                object value = field.GetValue(this);
+                if (value != null && !(value is BrandDiscountList))
+                {
+                    root.SetAttribute(field.Name, Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture));
+                }
+            }
+            System.Xml.XmlElement discounts = doc.CreateElement("BrandDiscounts");
+            root.AppendChild(discounts);
+            foreach (System.Collections.Generic.KeyValuePair<string, float> discount in ShipBrandDiscounts)
+            {
+                System.Xml.XmlElement element = doc.CreateElement("BrandDiscount");
+                element.SetAttribute("Brand", discount.Key);
+                element.SetAttribute("Discount", discount.Value.ToString(System.Globalization.CultureInfo.InvariantCulture));
+                discounts.AppendChild(element);
+            }
+            return doc.OuterXml;
+        }
     }
 }

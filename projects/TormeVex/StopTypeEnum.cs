@@ -8,6 +8,7 @@ namespace TormeVex
         StopUnlessForced,
         OverrideStop,
         e_HardStop,
-        e_Warning
+        e_Warning,
+        LineCanceled
     }
 }

@@ -4,5 +4,6 @@ namespace TormeVex
     /// contexts takes the positive ones).</summary>
     public enum UserContexts
     {
+        Dealer = 1
     }
 }

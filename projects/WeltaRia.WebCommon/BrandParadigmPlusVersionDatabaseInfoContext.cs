@@ -7,6 +7,8 @@ namespace WeltaRia.WebCommon
     public enum BrandParadigmPlusVersionDatabaseInfoContext
     {
         WebService = 0,
-        AllTablesLocal
+        AllTablesLocal,
+        /// <summary>A client without the tables: the lookups are collected and the web service fills them in.</summary>
+        Local
     }
 }

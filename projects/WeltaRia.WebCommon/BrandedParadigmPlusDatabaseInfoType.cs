@@ -27,6 +27,18 @@ namespace WeltaRia.WebCommon
         GetDimensionDisplayName_UD = WindowDimensionDisplayName,
         GetDimensionDisplayName_WSD = WindowSetDimensionDisplayName,
         LoadMullValueDisplayName = MullValues,
-        LoadQnA_MullValue = MullAnswers
+        LoadQnA_MullValue = MullAnswers,
+
+        // The kinds of option row whose backend names the dealer integration (part 155) writes.
+        Question = 11,
+        QuestionAndAnswer,
+        Prompt,
+        MassPricePrompt,
+        NotationQuestion,
+        ExactDimension,
+        MassPriceAdjustment,
+        PostAnswerQuestion,
+        PostNoQuestion,
+        PostYesQuestion
     }
 }

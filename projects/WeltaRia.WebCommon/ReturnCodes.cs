@@ -29,5 +29,6 @@ namespace WeltaRia.WebCommon
         SupportIssue,
         ReturnCodesComplete,
         KeyExchangeSuccess = Success,
+        SUCCESSFUL = Success,
     }
 }

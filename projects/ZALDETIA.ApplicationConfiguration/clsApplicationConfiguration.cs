@@ -44,7 +44,31 @@ namespace ZALDETIA.ApplicationConfiguration
             }
         }
 
+        /// <summary>
+        /// The configuration read as the parameterless constructor reads it, then from the same files
+        /// in ConfigFolder when one is given (null: only the files beside this assembly).
+        /// </summary>
+        public clsApplicationConfiguration(string ConfigFolder) : this()
+        {
+            if (ConfigFolder != null)
+            {
+                string sFile = Path.Combine(ConfigFolder, ConfigFileName);
+                if (File.Exists(sFile))
+                {
+                    LoadXml(new Encryption().Decrypt(sFile));
+                }
+                sFile = Path.Combine(ConfigFolder, IPConfigFileName);
+                if (File.Exists(sFile))
+                {
+                    LoadXml(File.ReadAllText(sFile));
+                }
+            }
+        }
+
         #region Properties
+        /// <summary>Whether purchase orders are kept with the unit configurations.</summary>
+        public bool EnablePOFunctionality { get; private set; }
+        public SpecialOrderBeforePricingSetDisplayTBD SpecialOrderBeforePricingSetDisplayTBD { get; private set; }
         public string ApplicationName { get; private set; }
         /// <summary>The file name of the application's icon, beside this assembly (setting ApplicationIcon).</summary>
         public string ApplicationIcon { get; private set; }
@@ -71,6 +95,8 @@ namespace ZALDETIA.ApplicationConfiguration
         public string QuoteService { get; private set; }
         public string AutoloaderService { get; private set; }
         public string WebAuthenticationKey { get; private set; }
+        /// <summary>The connection string of the server database, which the custom data access opens itself.</summary>
+        public string SQLServerConnectionString { get; private set; }
         public bool DisableConnectivityTestPrompt { get; private set; }
         public bool AllowDataCaching { get; private set; }
 
@@ -98,6 +124,22 @@ namespace ZALDETIA.ApplicationConfiguration
         public bool UseSharedAppFolderForTerminalServices { get; private set; }
         public SharedDatabasesForTerminalServices SharedDatabasesForTerminalServices { get; private set; }
         public int TerminalServicesSharedPKDatabaseMinimumPKVersion { get; private set; }
+
+        /// <summary>
+        /// The local Braberen database: Braberen.sdf, else Braberen.mdb, beside this assembly, or in
+        /// TerminalServerDatabaseDirectory in a terminal session when UseSharedAppFolderForTerminalServices
+        /// is set. The path is given whether the file exists or not.
+        /// </summary>
+        public string LocalBrabeRenDatabase
+        {
+            get
+            {
+                string sFolder = UseSharedAppFolderForTerminalServices && TormeVex.TerminalServer.TerminalServer.IsTerminalSession()
+                    ? TerminalServerDatabaseDirectory : Path.GetDirectoryName(typeof(clsApplicationConfiguration).Assembly.Location);
+                string sFile = Path.Combine(sFolder, "Braberen.sdf");
+                return File.Exists(sFile) ? sFile : Path.Combine(sFolder, "Braberen.mdb");
+            }
+        }
 
         /// <summary>Null unless the configuration has a TouchTimeConfiguration section.</summary>
         public TouchTimeConfiguration TouchTimeConfiguration { get; private set; }
@@ -184,12 +226,21 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "QuoteService": QuoteService = sValue; break;
                 case "AutoloaderService": AutoloaderService = sValue; break;
                 case "WebAuthenticationKey": WebAuthenticationKey = sValue; break;
+                case "SQLServerConnectionString": SQLServerConnectionString = sValue; break;
                 case "DisableConnectivityTestPrompt": DisableConnectivityTestPrompt = bValue; break;
                 case "AllowDataCaching": AllowDataCaching = bValue; break;
                 case "ReportOptionsTitle": ReportOptionsTitle = sValue; break;
                 case "SaveSelectedReportSettings": SaveSelectedReportSettings = bValue; break;
                 case "DealerSystem": DealerSystem = bValue; break;
                 case "UseLineLevelInstallation": UseLineLevelInstallation = bValue; break;
+                case "EnablePOFunctionality": EnablePOFunctionality = bValue; break;
+                case "SpecialOrderBeforePricingSetDisplayTBD":
+                    SpecialOrderBeforePricingSetDisplayTBD eTBD;
+                    if (Enum.TryParse(sValue, out eTBD))
+                    {
+                        SpecialOrderBeforePricingSetDisplayTBD = eTBD;
+                    }
+                    break;
                 case "EnableRetentionAndHeldItems": EnableRetentionAndHeldItems = bValue; break;
                 case "ServiceShowProductCode": ServiceShowProductCode = bValue; break;
                 case "ResourceSchedulingReturnsAvailable": ResourceSchedulingReturnsAvailable = bValue; break;

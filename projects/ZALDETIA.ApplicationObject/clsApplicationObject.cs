@@ -21,5 +21,15 @@ namespace ZALDETIA.ApplicationObject
 
         /// <summary>The folder the application runs from.</summary>
         public string AppPath { get; set; } = System.AppDomain.CurrentDomain.BaseDirectory;
+
+        /// <summary>
+        /// What a quote's totals are priced with, for a user of this configuration: the client's tax
+        /// code (null for none) and whether list prices are the customer's list price codes.
+        /// </summary>
+        public static TormeVex.Quotation.QuotePricingParams GetQuotePricingParams(TormeVex.Quotation.clsQuotation Quote, clsUser User,
+            ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration AppConfig, TormeVex.ClientTaxCode TaxCode, bool UseCustomerListPriceCodes)
+        {
+            return new TormeVex.Quotation.QuotePricingParams { TaxCode = TaxCode, UseCustomerListPriceCodes = UseCustomerListPriceCodes };
+        }
     }
 }

@@ -25,5 +25,11 @@ namespace ZALDETIA.IDataAccess
         void UnlockQuote(Guid quoteID, Guid userID);
 
         TormeVex.WorkflowGroupList GetAllWorkflowGroups();
+
+        /// <summary>The client's extra field number Field (1 to 25); empty when it has none.</summary>
+        string GetClientExtraField(Guid ClientID, int Field);
+
+        /// <summary>The shipping branches set to the product group, first the one to use.</summary>
+        System.Collections.Generic.List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName);
     }
 }

@@ -47,7 +47,7 @@ namespace ZALDETIA.LocalDataAccess
         }
 
         /// <summary>An open connection to the local database.</summary>
-        private DbConnection GetDBConnection()
+        public DbConnection GetDBConnection()
         {
             DbConnection connection = DBFactory.GetConnection(m_eBraberenDBType,
                 DBFactory.GetConnectionString(m_eBraberenDBType, m_sDatabasePath, DBSecurity.GetLocalDBPassword(m_eBraberenDBType, m_sDatabasePath)));

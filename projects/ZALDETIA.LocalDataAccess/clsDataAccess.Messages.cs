@@ -13,14 +13,17 @@ namespace ZALDETIA.LocalDataAccess
     /// </summary>
     public partial class clsDataAccess
     {
-        /// <summary>The local tables of the quotes' state, links, messages and excluded ship days, created on the first connection when missing.</summary>
+        /// <summary>The local tables of the quotes' state, links, messages, excluded ship days and preset discount dates, created on the first connection when missing.</summary>
         private static readonly string[] cLocalTables =
         {
             "CREATE TABLE IF NOT EXISTS Quotes (QuoteID GUID PRIMARY KEY, QuoteNumber TEXT, Status INT, DirtyBit INT)",
             "CREATE TABLE IF NOT EXISTS QuotesToQuotes (ParentQuoteID GUID, ChildQuoteID GUID, comment TEXT, Parentquotenumber TEXT, Childquotenumber TEXT, ChildType INT)",
             "CREATE TABLE IF NOT EXISTS Messages (MessageID GUID PRIMARY KEY, UserID GUID, MessageName TEXT, MessageText TEXT, MessageDate DATETIME, " +
             "BackGroundProcessing INT, DisplayMessageToUser INT, ProcessingFinished INT, MessageRead INT, ErrorOccurred INT, ErrorMessage TEXT, ReasonCode INT)",
-            "CREATE TABLE IF NOT EXISTS ExcludedDates (ID INTEGER PRIMARY KEY, ExcludedDay DATETIME)"
+            "CREATE TABLE IF NOT EXISTS ExcludedDates (ID INTEGER PRIMARY KEY, ExcludedDay DATETIME)",
+            "CREATE TABLE IF NOT EXISTS PresetDiscountEffectiveDates (PresetDiscountID GUID, Value REAL, StartDate DATETIME, EndDate DATETIME, LastUpdated DATETIME)",
+            cClientsTable,
+            cProductGroupShippingBranchesTable
         };
 
         private const string cMessageColumns = "MessageID, UserID, MessageName, MessageText, MessageDate, BackGroundProcessing, DisplayMessageToUser, ProcessingFinished, MessageRead, ErrorOccurred, ErrorMessage, ReasonCode";

@@ -82,5 +82,27 @@ namespace ZALDETIA.User
             }
             return false;
         }
+
+        public string UserName { get; set; }
+        public string Password { get; set; }
+
+        /// <summary>
+        /// True when the setting is granted for the dealer vendor: the setting's element whose VendorID
+        /// attribute is the vendor, else the setting as ValidateSecurity(string) reads it.
+        /// </summary>
+        public bool ValidateSecurity(string securitySetting, int vendorID)
+        {
+            XmlDocument xmlDoc = new XmlDocument();
+            xmlDoc.XmlResolver = null;
+            xmlDoc.LoadXml(m_sSecurityXML);
+            foreach (XmlElement element in xmlDoc.DocumentElement.SelectNodes(securitySetting + "[@VendorID]"))
+            {
+                if (element.GetAttribute("VendorID") == vendorID.ToString())
+                {
+                    return element.GetAttribute("value") != "0" && element.GetAttribute("value") != string.Empty;
+                }
+            }
+            return ValidateSecurity(securitySetting);
+        }
     }
 }

@@ -9,9 +9,22 @@ namespace ZALDETIA.IDataAccess
     {
         public abstract bool LoadQuote(ref clsQuotation oQD);
 
+        /// <summary>Loads the quote with the columns of the given row schema version.</summary>
+        public abstract bool LoadQuote(ref clsQuotation oQD, QuoteRowSchemaVersions Version);
+
+        /// <summary>Fills the master, found by its LineItemMasterID, with its lines.</summary>
+        public abstract void LoadLineItemMaster(ref clsLineItemMaster oIM);
+
         public abstract bool AddSmartQuote(clsQuotation quote, Guid userID, out Guid quoteHistoryID);
 
         public abstract bool DeleteLineItemMaster(Guid oIMid, Guid QuoteID);
+
+        /// <summary>The quote's number on the server; empty when the server has none.</summary>
+        public abstract string GetQuoteNumber(Guid QuoteID);
+
+        public abstract string GetClientExtraField(Guid ClientID, int Field);
+
+        public abstract System.Collections.Generic.List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName);
 
         public abstract TormeVex.ExcludedDatesList GetAllExcludedDates();
 

@@ -29,6 +29,9 @@ namespace ZALDETIA.WorkflowProject.Tests
             return true;
         }
 
+        public override bool LoadQuote(ref clsQuotation oQD, QuoteRowSchemaVersions Version) { return LoadQuote(ref oQD); }
+        public override void LoadLineItemMaster(ref clsLineItemMaster oIM) { throw new NotSupportedException(); }
+
         public override bool LockQuoteExclusive(Guid quoteID, Guid userID)
         {
             Guid holder;
@@ -39,6 +42,15 @@ namespace ZALDETIA.WorkflowProject.Tests
         }
 
         public override string GetLockUserName(Guid QuoteID) { return UserNames[Locks[QuoteID]]; }
+
+        public override string GetQuoteNumber(Guid QuoteID)
+        {
+            clsQuotation quote;
+            return Quotes.TryGetValue(QuoteID, out quote) ? quote.QuoteNumber : string.Empty;
+        }
+
+        public override string GetClientExtraField(Guid ClientID, int Field) { return string.Empty; }
+        public override List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName) { return new List<Guid>(); }
 
         public override void UnlockQuote(Guid quoteID, Guid userID)
         {

@@ -45,6 +45,8 @@ namespace ZALDETIA.ZALDETIAManager.Tests
         {
             public readonly List<object[]> Sent = new List<object[]>();
             public override bool LoadQuote(ref clsQuotation oQD) { throw new InvalidOperationException(); }
+            public override bool LoadQuote(ref clsQuotation oQD, QuoteRowSchemaVersions Version) { throw new InvalidOperationException(); }
+            public override void LoadLineItemMaster(ref clsLineItemMaster oIM) { throw new InvalidOperationException(); }
             public override bool AddSmartQuote(clsQuotation quote, Guid userID, out Guid quoteHistoryID) { throw new InvalidOperationException(); }
             public override bool DeleteLineItemMaster(Guid oIMid, Guid QuoteID) { return false; }
             public override TormeVex.ExcludedDatesList GetAllExcludedDates() { throw new InvalidOperationException(); }
@@ -53,6 +55,9 @@ namespace ZALDETIA.ZALDETIAManager.Tests
             public override TormeVex.NameValue.NameGUIDList GetAllClientsForUser(Guid UserID, bool bManufacturer) { throw new InvalidOperationException(); }
             public override bool LockQuoteExclusive(Guid quoteID, Guid userID) { throw new InvalidOperationException(); }
             public override string GetLockUserName(Guid QuoteID) { throw new InvalidOperationException(); }
+            public override string GetQuoteNumber(Guid QuoteID) { throw new InvalidOperationException(); }
+            public override string GetClientExtraField(Guid ClientID, int Field) { throw new InvalidOperationException(); }
+            public override List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName) { throw new InvalidOperationException(); }
             public override void UnlockQuote(Guid quoteID, Guid userID) { throw new InvalidOperationException(); }
             public override TormeVex.WorkflowGroupList GetAllWorkflowGroups() { throw new InvalidOperationException(); }
             public override TormeVex.TaskList GetAllTasks(bool customProcess) { throw new InvalidOperationException(); }

@@ -24,5 +24,38 @@ namespace TormeVex.NameValue
             }
             return null;
         }
+
+        /// <summary>
+        /// The quote's grand totals over the top-level lines of its line item masters that are not canceled:
+        /// dealer extended prices; customer extended prices with the quote's sales tax and freight and,
+        /// with a tax code, its surtax (rate times the customer total up to the surtax limit, or the whole
+        /// total when the limit is 0); list prices, the customer list prices when UseCustomerListPriceCodes.
+        /// </summary>
+        public static TormeVex.Quotation.QuotePricingTotals GetQuoteTotals(TormeVex.Quotation.clsQuotation Quote, TormeVex.Quotation.QuotePricingParams Params)
+        {
+            TormeVex.Quotation.QuotePricingTotals oTotals = new TormeVex.Quotation.QuotePricingTotals();
+            double dCustomer = 0;
+            foreach (TormeVex.Quotation.clsLineItemMaster oLIM in Quote.LineItemMasters)
+            {
+                foreach (TormeVex.Quotation.clsLineItem oLineItem in oLIM.LineItems)
+                {
+                    if (oLineItem.Canceled == TormeVex.Quotation.CanceledStatus.Canceled)
+                    {
+                        continue;
+                    }
+                    oTotals.DealerGrandTotal += oLineItem.DealerExtendedPrice;
+                    dCustomer += oLineItem.CustomerExtendedPrice;
+                    oTotals.TotalListPrice += (Params.UseCustomerListPriceCodes ? oLineItem.CustomerListPrice : oLineItem.ListPrice) * oLineItem.Quantity;
+                }
+            }
+            double dSurTax = 0;
+            if (Params.TaxCode != null)
+            {
+                double dLimit = (double)Params.TaxCode.SurTaxLimit;
+                dSurTax = (double)Params.TaxCode.SurTaxRate * (dLimit > 0 ? System.Math.Min(dCustomer, dLimit) : dCustomer);
+            }
+            oTotals.CustomerGrandTotal = dCustomer + Quote.TotalSalesTax + dSurTax + Quote.TotalFreightCharges;
+            return oTotals;
+        }
     }
 }

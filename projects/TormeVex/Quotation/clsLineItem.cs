@@ -10,6 +10,9 @@ namespace TormeVex.Quotation
         public Guid LineItemID { get; set; } = Guid.NewGuid();
         public int Number { get; set; }
         public string Description { get; set; } = string.Empty;
+        public string ProductCode { get; set; } = string.Empty;
+        public string Room { get; set; } = string.Empty;
+        public ConfiguratorTypes ConfiguratorType { get; set; }
         public CanceledStatus Canceled { get; set; }
         public double DealerPrice { get; set; }
         public double CustomerPrice { get; set; }
@@ -38,5 +41,44 @@ namespace TormeVex.Quotation
 
         /// <summary>Whether the line's custom line item control is expanded.</summary>
         public bool CustomLineItemControlVisibility { get; set; }
+
+        public int LineItemOrder { get; set; }
+        public int SeqID { get; set; }
+        public string IntegrationID { get; set; }
+        public bool Deleted { get; set; }
+        public bool SpecialOrderUnit { get; set; }
+        public DateTime DateInvoiced { get; set; }
+        public DateTime DateShipped { get; set; }
+        public DateTime ShipDate { get; set; }
+        public double DealerExtendedPrice { get; set; }
+        public double DealerQuotePrice { get; set; }
+        public double CustomerExtendedPrice { get; set; }
+        public double CustomerListPrice { get; set; }
+        public double CustomerDiscountableAmount { get; set; }
+        /// <summary>The price a two-step quote's distributor charges the dealer, per unit and extended.</summary>
+        public double TwoStepPrice { get; set; }
+        public double TwoStepExtendedPrice { get; set; }
+        public double ManufacturerPrice { get; set; }
+        public double ManufacturerExtendedPrice { get; set; }
+        public double ManufacturerCost { get; set; }
+        public double ManufacturerExtendedCost { get; set; }
+        public double ListPrice { get; set; }
+        public double OriginalDealerPrice { get; set; }
+        public double OriginalListPrice { get; set; }
+        public double OriginalManufacturerPrice { get; set; }
+        public double MarkupPct { get; set; }
+        public double MarkupAmt { get; set; }
+        public double DealerHandling { get; set; }
+        public double DealerMisc { get; set; }
+        public double FreightCharge { get; set; }
+        public double Tax1 { get; set; }
+        public double Tax2 { get; set; }
+        public double Tax3 { get; set; }
+        public double Tax4 { get; set; }
+        public double ManufacturerFreight { get; set; }
+        public byte[] SerializedDrawingPrimesNative { get; set; }
+        /// <summary>The line's extra data XML, zipped.</summary>
+        public byte[] ExtraDataNative { get; set; }
+        public InstallationChargeList InstallationCharges { get; set; } = new InstallationChargeList();
     }
 }

@@ -66,6 +66,16 @@ namespace TormeVex.Quotation
         /// <summary>Whether the line may be used, or why it must be removed.</summary>
         public UseablePermissions UseablePermission { get; set; }
         public StopTypeEnum StopType { get; set; }
+        public bool Deleted { get; set; }
+
+        /// <summary>The product groups this line may be sold under; none means any.</summary>
+        public List<string> AssociatedProductGroups { get; set; } = new List<string>();
+
+        /// <summary>Whether every line item of the master is canceled.</summary>
+        public bool AllLinesCanceled
+        {
+            get { return LineItems.TrueForAll(item => item.Canceled == CanceledStatus.Canceled); }
+        }
 
         /// <summary>How many of the line items are shown as child lines under the master.</summary>
         public int ChildLineVisibleCount { get; private set; }
@@ -217,5 +227,22 @@ namespace TormeVex.Quotation
             }
             return item;
         }
+
+        /// <summary>Where line item masters load and store their unit configurations.</summary>
+        public static IUnitConfigurationDataAccess UnitConfigurationDataAccess { get; set; }
+
+        /// <summary>UnitConfiguration zipped, or null when there is none.</summary>
+        public byte[] UnitConfigurationNative
+        {
+            get { return UnitConfiguration == null ? null : Zip.ZipData(UnitConfiguration); }
+        }
+
+        public byte[] SerializedDrawingPrimesNative { get; set; }
+        public int ItemID { get; set; }
+        public int BrandID { get; set; }
+        public int ProductKnowledgeVer { get; set; }
+        /// <summary>The canceled state as stored; int.MinValue when it was never set.</summary>
+        public int CanceledValue { get; set; } = int.MinValue;
+        public LineItemMasterDealerVendor DealerVendor { get; set; } = new LineItemMasterDealerVendor();
     }
 }

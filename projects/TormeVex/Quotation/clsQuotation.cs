@@ -62,6 +62,13 @@ namespace TormeVex.Quotation
         /// <summary>The quote's notes XML (notes/note1 .. note6).</summary>
         public string Notes { get; set; }
         public bool Rush { get; set; }
+        public Guid ShippingBranchID { get; set; }
+
+        /// <summary>The product groups the quote's client may order (the client's extra field 16).</summary>
+        public List<string> BaseProductGroups { get; set; } = new List<string>();
+
+        /// <summary>The product groups that every line of the quote allows, narrowed from BaseProductGroups.</summary>
+        public List<string> AssociatedProductGroups { get; set; } = new List<string>();
 
         /// <summary>The quote's workflow, once one is started.</summary>
         public QuoteWFInfo QuoteWFInfo { get; set; }
@@ -153,5 +160,25 @@ namespace TormeVex.Quotation
                 }
             }
         }
+
+        public string ClientIntegrationID { get; set; }
+        public string PayTermsCode { get; set; }
+        public string DealerPONumber { get; set; }
+        public string SalesRepCode { get; set; }
+        /// <summary>The quote's contact.</summary>
+        public ClientsStruct clientinfo { get; set; } = new ClientsStruct();
+        public ClientsStruct ProjectOwner { get; set; } = new ClientsStruct();
+        public int ClientTaxCodeID { get; set; }
+        public QuoteTypes QuoteType { get; set; }
+        public MarkupTypes MarkupType { get; set; }
+        public double TwoStepMarginAmtPreference { get; set; }
+        public double TwoStepMarginPctPreference { get; set; }
+        public byte Custom1Tiny { get; set; }
+        public byte Custom2Tiny { get; set; }
+        public byte Custom3Tiny { get; set; }
+        public byte Custom4Tiny { get; set; }
+        public byte Custom5Tiny { get; set; }
+        public byte Custom6Tiny { get; set; }
+        public List<QuotePayment> QuotePayments { get; } = new List<QuotePayment>();
     }
 }

@@ -29,5 +29,21 @@ namespace WeltaRia.ClassLibraryResource {
         public static string VisualizationText {
             get { return ResourceManager.GetString("VisualizationText", resourceCulture); }
         }
+
+        public static string WindowCallSizeAnswerConstruction {
+            get { return ResourceManager.GetString("WindowCallSizeAnswerConstruction", resourceCulture); }
+        }
+
+        public static string EgressIndicator {
+            get { return ResourceManager.GetString("EgressIndicator", resourceCulture); }
+        }
+
+        public static string StandardGridWidthHeader {
+            get { return ResourceManager.GetString("StandardGridWidthHeader", resourceCulture); }
+        }
+
+        public static string StandardGridHeightHeader {
+            get { return ResourceManager.GetString("StandardGridHeightHeader", resourceCulture); }
+        }
     }
 }

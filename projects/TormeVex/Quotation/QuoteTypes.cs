@@ -1,0 +1,9 @@
+namespace TormeVex.Quotation
+{
+    /// <summary>The kind of a quote; a two-step quote is priced through a distributor.</summary>
+    public enum QuoteTypes
+    {
+        Standard = 0,
+        TwoStep
+    }
+}
