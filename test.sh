@@ -9,20 +9,19 @@ dlls=$(ls tests/*/bin/Debug/*.Tests.dll 2>/dev/null)
 rm -rf TestResults; mkdir -p TestResults
 # One runner process per test assembly. Mono now and then hangs while it unloads a test
 # assembly's app domain (its timer thread is aborted mid-sort) after every test has run; such a
-# run is stopped after two minutes and run once more. An assembly with a failure is run once more
-# too, and named: Autoloader.Tests' download test fails now and then when run after the others
-# (state left by an earlier test; not yet found). A failure that repeats stays a failure.
+# run is stopped after two minutes and run once more. Xvfb runs with -noreset: without it the
+# server resets when its last client disconnects, and libgdiplus's brief DPI query before the
+# first WinForms window can leave that window's connection to land in the reset.
 export RUNNER=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
-xvfb-run -a bash -c '
+xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" bash -c '
 rc=0
 for d in '"$(echo $dlls)"'; do
   n=$(basename "$d" .dll)
   for try in 1 2; do
     timeout -k 5 120 mono "$RUNNER" "$d" -nologo -noshadow -parallel none -xml "TestResults/$n.xml"
     r=$?
-    [ $r -eq 0 ] && break
     if [ $r -eq 124 ] || [ $r -eq 137 ]; then echo "$n: the runner did not end; running it again"
-    else echo "$n: failed; running it once more"; fi
+    else break; fi
   done
   [ $r -ne 0 ] && rc=1
 done

@@ -16,6 +16,10 @@ using ZALDETIA.Versioning;
 using ZALDETIA.DealerIntegration.Framework;
 using WeltaRia.LineItemOptions;
 using System.Data;
+using BrandSeldaVexVersionDatabaseInfo = WeltaRia.WebCommon.BrandParadigmPlusVersionDatabaseInfo;
+using BrandSeldaVexVersionDatabaseInfoContext = WeltaRia.WebCommon.BrandParadigmPlusVersionDatabaseInfoContext;
+using BrandedSeldaVexDatabaseInfo = WeltaRia.WebCommon.BrandedParadigmPlusDatabaseInfo;
+using BrandedSeldaVexDatabaseInfoType = WeltaRia.WebCommon.BrandedParadigmPlusDatabaseInfoType;
 
 namespace WeltaRia.BaseCampDealerIntegration
 {
@@ -387,7 +391,7 @@ namespace WeltaRia.BaseCampDealerIntegration
             // server call.
             Dictionary<string, string[]> oPRODBVersionDetails = new Dictionary<string, string[]>();
 
-            foreach (clsLineItemMaster oLIM in (ArrayList)oQuote.LineItemMasters)
+            foreach (clsLineItemMaster oLIM in oQuote.LineItemMasters)
             {
                 StandardLineItemMaster oStandardLineItemMaster = new StandardLineItemMaster();
                 oStandardLineItemMaster.LineItemMasterID = oLIM.LineItemMasterID;
@@ -766,7 +770,7 @@ namespace WeltaRia.BaseCampDealerIntegration
         /// missing notes add nothing. Quote and ClientExtraFields are null for line items, so only
         /// notes and LineItemField types are usable there.
         /// </summary>
-        private void ProcessCustomFields(List<BaseCampDealerIntegrationCustomField> Fields, string NotesRawXML, ArrayList ExtraFields, string[] ClientExtraFields, clsQuotation Quote, AdditionalFieldList AdditionalFields)
+        private void ProcessCustomFields(List<BaseCampDealerIntegrationCustomField> Fields, string NotesRawXML, IList ExtraFields, string[] ClientExtraFields, clsQuotation Quote, AdditionalFieldList AdditionalFields)
         {
             XmlDocument oNotesXmlDocument = null;
             bool bTriedNotes = false;

@@ -36,7 +36,7 @@ namespace WeltaRia.WebCommon
         /// <summary>Lookups can be made: collected for the web service, or read from a local database.</summary>
         public bool IsValid()
         {
-            return Context == BrandParadigmPlusVersionDatabaseInfoContext.WebService || m_oConnection != null;
+            return Context != BrandParadigmPlusVersionDatabaseInfoContext.AllTablesLocal || m_oConnection != null;
         }
 
         /// <summary>

@@ -1,15 +1,18 @@
 namespace TormeVex.Quotation
 {
     /// <summary>
-    /// An installation charge on a line item: its dealer price for one unit and how many it takes per
-    /// unit of the line; the totals are set by InstallationChargeList.ComputePricing.
+    /// An installation charge on a line item: its dealer labor and material prices and how many it
+    /// takes per unit of the line; the charge types pick the parts the dealer and the customer pay.
+    /// The totals are set by ChargeList.ComputePricing.
     /// </summary>
     public class Charge
     {
         public string ChargeName { get; set; }
-        public decimal DealerPrice { get; set; }
-        public decimal Quantity { get; set; } = 1;
-        public int CustomerChargeType { get; set; }
+        public InstallationChargeTypes DealerChargeType { get; set; }
+        public InstallationChargeTypes CustomerChargeType { get; set; }
+        public decimal DealerLaborPrice { get; set; }
+        public decimal DealerMaterialPrice { get; set; }
+        public decimal DealerChargeQuantity { get; set; } = 1;
         public int DealerTaxSelection { get; set; }
 
         /// <summary>The dealer price of the charge for one unit of the line.</summary>
@@ -18,5 +21,16 @@ namespace TormeVex.Quotation
         public decimal DealerExtendedPrice { get; set; }
         public decimal TotalCustomerPrice { get; set; }
         public decimal CustomerExtendedPrice { get; set; }
+
+        /// <summary>The labor price, the material price or both, as the charge type picks, times the charge quantity.</summary>
+        internal decimal PriceFor(InstallationChargeTypes ChargeType)
+        {
+            decimal mPrice = ChargeType == InstallationChargeTypes.Material ? 0 : DealerLaborPrice;
+            if (ChargeType != InstallationChargeTypes.Labor)
+            {
+                mPrice += DealerMaterialPrice;
+            }
+            return mPrice * DealerChargeQuantity;
+        }
     }
 }

@@ -79,6 +79,6 @@ namespace TormeVex.Quotation
         public byte[] SerializedDrawingPrimesNative { get; set; }
         /// <summary>The line's extra data XML, zipped.</summary>
         public byte[] ExtraDataNative { get; set; }
-        public InstallationChargeList InstallationCharges { get; set; } = new InstallationChargeList();
+        public ChargeList InstallationCharges { get; set; } = new ChargeList();
     }
 }

@@ -179,6 +179,6 @@ namespace TormeVex.Quotation
         public byte Custom4Tiny { get; set; }
         public byte Custom5Tiny { get; set; }
         public byte Custom6Tiny { get; set; }
-        public List<QuotePayment> QuotePayments { get; } = new List<QuotePayment>();
+        public QuotePaymentList QuotePayments { get; set; } = new QuotePaymentList();
     }
 }

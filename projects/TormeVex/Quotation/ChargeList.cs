@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace TormeVex.Quotation
 {
     /// <summary>A line item's installation charges and their dealer and customer totals.</summary>
-    public class InstallationChargeList : List<Charge>
+    public class ChargeList : List<Charge>
     {
         /// <summary>Sum of the charges' dealer extended prices, set by ComputePricing.</summary>
         public decimal DealerTotal { get; private set; }
@@ -11,11 +11,12 @@ namespace TormeVex.Quotation
         public decimal CustomerTotal { get; private set; }
 
         /// <summary>
-        /// Prices every charge for the line: per unit of the line its dealer price times its quantity,
-        /// extended by the line's quantity; the customer price takes the line's markup percent as a
-        /// markup on the dealer price or, for MarkupTypes.Margin, as the margin of the customer price.
-        /// A canceled line prices to nothing unless IncludeCanceled; RoundToCents rounds each price to
-        /// two places. The totals are the same in every user context.
+        /// Prices every charge for the line, per unit of the line and extended by the line's quantity:
+        /// the dealer pays the parts its dealer charge type picks; the customer the parts its customer
+        /// charge type picks, with the line's markup percent as a markup on that dealer price or, for
+        /// MarkupTypes.Margin, as the margin of the customer price. A canceled line prices to nothing
+        /// unless IncludeCanceled; RoundToCents rounds each price to two places. The totals are the
+        /// same in every user context.
         /// </summary>
         public void ComputePricing(clsLineItem LineItem, bool IncludeCanceled, MarkupTypes MarkupType, bool RoundToCents, UserContexts Context)
         {
@@ -28,24 +29,23 @@ namespace TormeVex.Quotation
             decimal mMarkup = (decimal)LineItem.MarkupPct / 100m;
             foreach (Charge oCharge in this)
             {
-                oCharge.TotalDealerPrice = oCharge.DealerPrice * oCharge.Quantity;
-                oCharge.DealerExtendedPrice = oCharge.TotalDealerPrice * (decimal)LineItem.Quantity;
+                oCharge.TotalDealerPrice = oCharge.PriceFor(oCharge.DealerChargeType);
+                decimal mCustomerBase = oCharge.PriceFor(oCharge.CustomerChargeType);
                 if (MarkupType == MarkupTypes.Margin)
                 {
-                    oCharge.TotalCustomerPrice = mMarkup < 1 ? oCharge.TotalDealerPrice / (1 - mMarkup) : oCharge.TotalDealerPrice;
+                    oCharge.TotalCustomerPrice = mMarkup < 1 ? mCustomerBase / (1 - mMarkup) : mCustomerBase;
                 }
                 else
                 {
-                    oCharge.TotalCustomerPrice = oCharge.TotalDealerPrice * (1 + mMarkup);
+                    oCharge.TotalCustomerPrice = mCustomerBase * (1 + mMarkup);
                 }
-                oCharge.CustomerExtendedPrice = oCharge.TotalCustomerPrice * (decimal)LineItem.Quantity;
                 if (RoundToCents)
                 {
                     oCharge.TotalDealerPrice = decimal.Round(oCharge.TotalDealerPrice, 2);
-                    oCharge.DealerExtendedPrice = decimal.Round(oCharge.DealerExtendedPrice, 2);
                     oCharge.TotalCustomerPrice = decimal.Round(oCharge.TotalCustomerPrice, 2);
-                    oCharge.CustomerExtendedPrice = decimal.Round(oCharge.CustomerExtendedPrice, 2);
                 }
+                oCharge.DealerExtendedPrice = oCharge.TotalDealerPrice * (decimal)LineItem.Quantity;
+                oCharge.CustomerExtendedPrice = oCharge.TotalCustomerPrice * (decimal)LineItem.Quantity;
                 DealerTotal += oCharge.DealerExtendedPrice;
                 CustomerTotal += oCharge.CustomerExtendedPrice;
             }

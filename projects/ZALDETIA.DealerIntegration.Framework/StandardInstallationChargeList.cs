@@ -1,0 +1,8 @@
+using System.Collections.Generic;
+
+namespace ZALDETIA.DealerIntegration.Framework
+{
+    public class StandardInstallationChargeList : List<StandardInstallationCharge>
+    {
+    }
+}
