@@ -11,7 +11,7 @@ namespace WeltaRia
 	/// <summary>
 	/// Represents a windowset.
 	/// </summary>
-	public class Windowset : AWindowset
+	public partial class Windowset : AWindowset
   {
 		/// <summary>
 		/// outputs a pksr snippet for the windowset

@@ -1,4 +1,3 @@
-using ZALDETIA.Interface;
 namespace WeltaRia
 {
     public abstract class ABomConverter

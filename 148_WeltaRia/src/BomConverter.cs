@@ -1,4 +1,3 @@
-using ZALDETIA.Interface;
 using System;
 using System.Data.SqlClient;
 

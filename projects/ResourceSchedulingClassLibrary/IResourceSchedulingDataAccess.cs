@@ -13,5 +13,9 @@ namespace ResourceSchedulingClassLibrary
         DataTable GetSchedulableHeldItemsForQuote(Guid gQuoteID);
 
         void UpdateSchedulableHeldItemsForQuote(DataTable oData);
+
+        /// <summary>Saves the appointment as cancelled, with its cancellation record, and unlinks its
+        /// held items.</summary>
+        void CancelAppointment(AppointmentObject oAppointment, int UserContext);
     }
 }

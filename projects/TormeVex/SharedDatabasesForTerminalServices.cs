@@ -8,6 +8,11 @@ namespace TormeVex
     {
         None = 0,
         PK = 1,
-        OperatingFolder = 2
+        OperatingFolder = 2,
+        Reporting = 4,
+        ParadigmPlusParts = 8,
+        Inventory = 16,
+        Catalog = 32,
+        CertifiedModCodes = 64
     }
 }

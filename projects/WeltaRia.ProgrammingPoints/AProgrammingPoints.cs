@@ -24,5 +24,14 @@ namespace WeltaRia.ProgrammingPoints
         {
             return false;
         }
+
+        /// <summary>
+        /// Lets the customer narrow the users who may service a quote. By default the list is null,
+        /// and every offered user stays.
+        /// </summary>
+        public virtual GetUsersToServiceQuoteResultsParameters GetUsersToServiceQuote(GetUsersToServiceQuoteParameters parameters)
+        {
+            return new GetUsersToServiceQuoteResultsParameters();
+        }
     }
 }

@@ -124,6 +124,10 @@ namespace ZALDETIA.ApplicationConfiguration
         public bool UseSharedAppFolderForTerminalServices { get; private set; }
         public SharedDatabasesForTerminalServices SharedDatabasesForTerminalServices { get; private set; }
         public int TerminalServicesSharedPKDatabaseMinimumPKVersion { get; private set; }
+        /// <summary>The user's local database file, as configured (relative paths from the working folder).</summary>
+        public string LocalUserDatabase { get; private set; }
+        /// <summary>Whether the hash codes of the configurator's global changes and preferences are logged.</summary>
+        public bool EnableConfiguratorPreferencesHashcodeLogging { get; private set; }
 
         /// <summary>
         /// The local Braberen database: Braberen.sdf, else Braberen.mdb, beside this assembly, or in
@@ -145,6 +149,43 @@ namespace ZALDETIA.ApplicationConfiguration
         public TouchTimeConfiguration TouchTimeConfiguration { get; private set; }
         public ResourceSchedulingConfiguration ResourceSchedulingConfiguration { get; private set; }
         public QuoteNoteConfigList QuoteNoteConfigs { get; private set; }
+
+        /// <summary>Whether a master line shows the customer list price above its promotional price, as a line does.</summary>
+        public bool ShowCustomerListPriceOnLineItemMaster { get; private set; }
+        /// <summary>Whether the line item list leaves out its pricing column.</summary>
+        public bool HidePricingColumn { get; private set; }
+        public bool ShowLineItemLongDescriptionAsToolTip { get; private set; }
+        /// <summary>Whether a line shows the icons of its brands.</summary>
+        public bool ShowBrandsIcon { get; private set; }
+        /// <summary>Whether each brand icon is labelled with the publish version of its product knowledge.</summary>
+        public bool ShowPublishVersion { get; private set; }
+        /// <summary>Whether the line's picture is kept with it and printed.</summary>
+        public bool SaveLineItemImage { get; private set; }
+        /// <summary>How long a tooltip stays open; WPF's own 5000 when no file gives it.</summary>
+        public int ShowToolTipCaptionInMilliSeconds { get; private set; } = 5000;
+        /// <summary>Whether lines carry installation lines.</summary>
+        public bool InstallationLinesEnabled { get; private set; }
+        /// <summary>Whether a line's quantity may be negative.</summary>
+        public bool AllowNegativeLIQuantity { get; private set; }
+        /// <summary>The assembly and class of a customer's own control drawn under each line; empty for none.</summary>
+        public string WPFCustomLineItemControlAssembly { get; private set; } = string.Empty;
+        public string WPFCustomLineItemControlClass { get; private set; } = string.Empty;
+
+        private string m_sAdditionalUnitPromotionalText;
+
+        public bool AdditionalUnitPromotionalTextIsNullOrEmpty()
+        {
+            return string.IsNullOrEmpty(m_sAdditionalUnitPromotionalText);
+        }
+
+        /// <summary>
+        /// The message under a scaled quantity discount: the setting AdditionalUnitPromotionalText
+        /// with {0} standing for the units the discount is worth.
+        /// </summary>
+        public string AdditionalUnitPromotionalText(int units)
+        {
+            return string.Format(m_sAdditionalUnitPromotionalText, units);
+        }
         #endregion
 
         private void LoadXml(string sXML)
@@ -279,8 +320,28 @@ namespace ZALDETIA.ApplicationConfiguration
                         TerminalServicesSharedPKDatabaseMinimumPKVersion = iMinimumPKVersion;
                     }
                     break;
+                case "LocalUserDatabase": LocalUserDatabase = sValue; break;
+                case "EnableConfiguratorPreferencesHashcodeLogging": EnableConfiguratorPreferencesHashcodeLogging = bValue; break;
                 case "ProjectLevelDataForOpportunities": ProjectLevelDataForOpportunities = bValue; break;
                 case "ShowPromotionalCustomerPricing": ShowPromotionalCustomerPricing = bValue; break;
+                case "ShowCustomerListPriceOnLineItemMaster": ShowCustomerListPriceOnLineItemMaster = bValue; break;
+                case "HidePricingColumn": HidePricingColumn = bValue; break;
+                case "ShowLineItemLongDescriptionAsToolTip": ShowLineItemLongDescriptionAsToolTip = bValue; break;
+                case "ShowBrandsIcon": ShowBrandsIcon = bValue; break;
+                case "ShowPublishVersion": ShowPublishVersion = bValue; break;
+                case "SaveLineItemImage": SaveLineItemImage = bValue; break;
+                case "ShowToolTipCaptionInMilliSeconds":
+                    int iToolTipMilliSeconds;
+                    if (int.TryParse(sValue, out iToolTipMilliSeconds))
+                    {
+                        ShowToolTipCaptionInMilliSeconds = iToolTipMilliSeconds;
+                    }
+                    break;
+                case "InstallationLinesEnabled": InstallationLinesEnabled = bValue; break;
+                case "AllowNegativeLIQuantity": AllowNegativeLIQuantity = bValue; break;
+                case "WPFCustomLineItemControlAssembly": WPFCustomLineItemControlAssembly = sValue; break;
+                case "WPFCustomLineItemControlClass": WPFCustomLineItemControlClass = sValue; break;
+                case "AdditionalUnitPromotionalText": m_sAdditionalUnitPromotionalText = sValue; break;
             }
         }
     }

@@ -8,6 +8,9 @@ namespace ZALDETIA.IDataAccess
     {
         bool LoadQuote(ref clsQuotation oQD);
 
+        /// <summary>Loads the quote with the given number; false when none has it.</summary>
+        bool LoadQuote(ref clsQuotation oQD, string QuoteNumber);
+
         /// <summary>Saves the quote and returns the ID of the history entry written for it.</summary>
         bool AddSmartQuote(clsQuotation quote, Guid userID, out Guid quoteHistoryID);
 
@@ -31,5 +34,8 @@ namespace ZALDETIA.IDataAccess
 
         /// <summary>The shipping branches set to the product group, first the one to use.</summary>
         System.Collections.Generic.List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName);
+
+        /// <summary>The publish version of the brand in the PK version; -1 when none is known.</summary>
+        int GetPublishVersion(int brandID, int pkVersion);
     }
 }

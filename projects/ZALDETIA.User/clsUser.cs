@@ -84,6 +84,10 @@ namespace ZALDETIA.User
         }
 
         public string UserName { get; set; }
+
+        /// <summary>The context the user works in; the data access sends it with its queries.</summary>
+        public TormeVex.UserContexts UserContext { get; set; }
+
         public string Password { get; set; }
 
         /// <summary>

@@ -9,6 +9,9 @@ namespace ZALDETIA.IDataAccess
     {
         public abstract bool LoadQuote(ref clsQuotation oQD);
 
+        /// <summary>Loads the quote with the given number; false when none has it.</summary>
+        public abstract bool LoadQuote(ref clsQuotation oQD, string QuoteNumber);
+
         /// <summary>Loads the quote with the columns of the given row schema version.</summary>
         public abstract bool LoadQuote(ref clsQuotation oQD, QuoteRowSchemaVersions Version);
 
@@ -25,6 +28,8 @@ namespace ZALDETIA.IDataAccess
         public abstract string GetClientExtraField(Guid ClientID, int Field);
 
         public abstract System.Collections.Generic.List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName);
+
+        public abstract int GetPublishVersion(int brandID, int pkVersion);
 
         public abstract TormeVex.ExcludedDatesList GetAllExcludedDates();
 

@@ -31,12 +31,14 @@ namespace GarbeLia.Tests
             }
 
             public override bool LoadQuote(ref clsQuotation oQD) { throw new InvalidOperationException(); }
+            public override bool LoadQuote(ref clsQuotation oQD, string QuoteNumber) { throw new InvalidOperationException(); }
             public override void LoadLineItemMaster(ref clsLineItemMaster oIM) { throw new InvalidOperationException(); }
             public override bool AddSmartQuote(clsQuotation quote, Guid userID, out Guid quoteHistoryID) { throw new InvalidOperationException(); }
             public override bool DeleteLineItemMaster(Guid oIMid, Guid QuoteID) { throw new InvalidOperationException(); }
             public override string GetQuoteNumber(Guid QuoteID) { throw new InvalidOperationException(); }
             public override string GetClientExtraField(Guid ClientID, int Field) { throw new InvalidOperationException(); }
             public override List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName) { throw new InvalidOperationException(); }
+            public override int GetPublishVersion(int brandID, int pkVersion) { throw new InvalidOperationException(); }
             public override ExcludedDatesList GetAllExcludedDates() { throw new InvalidOperationException(); }
             public override List<int> GetLicenseIDsForUser(Guid userID, string applicationName) { throw new InvalidOperationException(); }
             public override int GetLicenseIDForClient(Guid clientID, string applicationName) { throw new InvalidOperationException(); }

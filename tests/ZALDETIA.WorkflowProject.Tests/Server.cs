@@ -30,6 +30,19 @@ namespace ZALDETIA.WorkflowProject.Tests
         }
 
         public override bool LoadQuote(ref clsQuotation oQD, QuoteRowSchemaVersions Version) { return LoadQuote(ref oQD); }
+
+        public override bool LoadQuote(ref clsQuotation oQD, string QuoteNumber)
+        {
+            foreach (clsQuotation quote in Quotes.Values)
+            {
+                if (quote.QuoteNumber == QuoteNumber)
+                {
+                    oQD = quote;
+                    return true;
+                }
+            }
+            return false;
+        }
         public override void LoadLineItemMaster(ref clsLineItemMaster oIM) { throw new NotSupportedException(); }
 
         public override bool LockQuoteExclusive(Guid quoteID, Guid userID)
@@ -51,6 +64,7 @@ namespace ZALDETIA.WorkflowProject.Tests
 
         public override string GetClientExtraField(Guid ClientID, int Field) { return string.Empty; }
         public override List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName) { return new List<Guid>(); }
+        public override int GetPublishVersion(int brandID, int pkVersion) { return -1; }
 
         public override void UnlockQuote(Guid quoteID, Guid userID)
         {

@@ -45,6 +45,7 @@ namespace ZALDETIA.ZALDETIAManager.Tests
         {
             public readonly List<object[]> Sent = new List<object[]>();
             public override bool LoadQuote(ref clsQuotation oQD) { throw new InvalidOperationException(); }
+            public override bool LoadQuote(ref clsQuotation oQD, string QuoteNumber) { throw new InvalidOperationException(); }
             public override bool LoadQuote(ref clsQuotation oQD, QuoteRowSchemaVersions Version) { throw new InvalidOperationException(); }
             public override void LoadLineItemMaster(ref clsLineItemMaster oIM) { throw new InvalidOperationException(); }
             public override bool AddSmartQuote(clsQuotation quote, Guid userID, out Guid quoteHistoryID) { throw new InvalidOperationException(); }
@@ -58,6 +59,7 @@ namespace ZALDETIA.ZALDETIAManager.Tests
             public override string GetQuoteNumber(Guid QuoteID) { throw new InvalidOperationException(); }
             public override string GetClientExtraField(Guid ClientID, int Field) { throw new InvalidOperationException(); }
             public override List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName) { throw new InvalidOperationException(); }
+            public override int GetPublishVersion(int brandID, int pkVersion) { throw new InvalidOperationException(); }
             public override void UnlockQuote(Guid quoteID, Guid userID) { throw new InvalidOperationException(); }
             public override TormeVex.WorkflowGroupList GetAllWorkflowGroups() { throw new InvalidOperationException(); }
             public override TormeVex.TaskList GetAllTasks(bool customProcess) { throw new InvalidOperationException(); }

@@ -16,6 +16,7 @@ using WeltaRia.WebCommon.Encryption;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationPrefs;
 using ZALDETIA.User;
+using LogUtility = WeltaRia.Log.LogUtility;
 
 namespace ZALDETIA.ApplicationObject
 {
@@ -531,6 +532,7 @@ namespace ZALDETIA.ApplicationObject
 
                             // Copy the database file
                             RemoteFileSource.CopyTo(UserProfileDirectory + LocalDatabaseRelativePath, true);
+                            RemoteFileDestination.Refresh();
 
                             // The copy is given the root file's times so the saved record and the
                             // files stay consistent. Attributes are reset so the copy is writable
@@ -942,7 +944,7 @@ namespace ZALDETIA.ApplicationObject
                 oLog.PostMessage("Start: compact local user database.");
 
                 string error;
-                DBFactory.CompactDatabase(DataProviderType.OLEDB, UserBraberenMDBInfo.FullName, out error);
+                DBFactory.CompactDatabase(ZALDETIA.AutoloaderLib.DataProviderType.OleDb, UserBraberenMDBInfo.FullName, out error);
 
                 // Any compaction error is only logged. The sync continues regardless.
                 oLog.PostMessage(error);

@@ -3,12 +3,19 @@ using System.IO;
 
 namespace WeltaRia.Log
 {
-    /// <summary>Appends timestamped messages to a log file in a given folder.</summary>
+    /// <summary>Appends timestamped messages to a log file in a given folder, which it makes when missing.</summary>
     public class LogUtility
     {
         private static readonly object s_oLock = new object();
         private readonly string m_sLogFilePath;
         private readonly bool m_bUseBlockLock;
+        private readonly string m_sLevel = string.Empty;
+
+        /// <summary>The level a line is posted at; the log's default level is written on each line.</summary>
+        public enum LogLevel
+        {
+            DEBUG
+        }
 
         public LogUtility(string logDirectory, string logFileName) : this(logDirectory, logFileName, false)
         {
@@ -16,13 +23,20 @@ namespace WeltaRia.Log
 
         public LogUtility(string logDirectory, string logFileName, bool useBlockLock)
         {
+            // The folder is made when missing (a new user's profile folder, a relative DebugLogs).
+            Directory.CreateDirectory(logDirectory);
             m_sLogFilePath = Path.Combine(logDirectory, logFileName);
             m_bUseBlockLock = useBlockLock;
         }
 
+        public LogUtility(string logDirectory, string logFileName, bool useBlockLock, LogLevel defaultLogLevel) : this(logDirectory, logFileName, useBlockLock)
+        {
+            m_sLevel = defaultLogLevel + " ";
+        }
+
         public void PostMessage(string message)
         {
-            string line = DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") + " " + message + Environment.NewLine;
+            string line = DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") + " " + m_sLevel + message + Environment.NewLine;
             if (m_bUseBlockLock)
             {
                 lock (s_oLock)
@@ -30,6 +44,11 @@ namespace WeltaRia.Log
             }
             else
                 File.AppendAllText(m_sLogFilePath, line);
+        }
+
+        public void PostMessage(Exception ex)
+        {
+            PostMessage(GetMessageFromException(ex));
         }
 
         /// <summary>The exception's message followed by those of its inner exceptions, and its stack trace.</summary>

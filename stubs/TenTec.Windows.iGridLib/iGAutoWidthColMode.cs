@@ -1,0 +1,10 @@
+// Stand-in for 10Tec iGrid's column auto-width mode (see iGrid.cs): LastCol fills the grid's
+// width with the last column.
+namespace TenTec.Windows.iGridLib
+{
+    public enum iGAutoWidthColMode
+    {
+        None,
+        LastCol
+    }
+}

@@ -1,0 +1,42 @@
+// Stand-in for 10Tec iGrid's column collection (see iGrid.cs).
+using System.Windows.Forms;
+
+namespace TenTec.Windows.iGridLib
+{
+    public class iGColCollection
+    {
+        private readonly iGrid m_oOwner;
+
+        internal iGColCollection(iGrid owner)
+        {
+            m_oOwner = owner;
+        }
+
+        /// <summary>Adds one column a pattern: a check box column for a Check style, else a text
+        /// column, read-only when its style says so.</summary>
+        public void AddRange(iGColPattern[] patterns)
+        {
+            foreach (iGColPattern pattern in patterns)
+            {
+                iGCellStyle style = pattern.CellStyle ?? m_oOwner.DefaultCol.CellStyle;
+                DataGridViewColumn column;
+                if (style != null && style.Type == iGCellType.Check)
+                {
+                    column = new DataGridViewCheckBoxColumn();
+                }
+                else
+                {
+                    column = new DataGridViewTextBoxColumn();
+                }
+
+                column.Name = pattern.Key;
+                column.HeaderText = pattern.Key;
+                column.SortMode = DataGridViewColumnSortMode.NotSortable;
+                column.ReadOnly = style != null && style.ReadOnly == iGBool.True;
+                m_oOwner.Grid.Columns.Add(column);
+            }
+
+            m_oOwner.ApplyAutoWidth();
+        }
+    }
+}

@@ -1,0 +1,33 @@
+// Stand-in for 10Tec iGrid's row (see iGrid.cs): its cells, its own style and the caller's tag.
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace TenTec.Windows.iGridLib
+{
+    public class iGRow
+    {
+        private readonly DataGridViewRow m_oRow;
+
+        internal iGRow(iGrid owner, DataGridViewRow row)
+        {
+            m_oRow = row;
+            Cells = new iGRowCellCollection(owner, row);
+            CellStyle = new iGCellStyle(false);
+            CellStyle.Changed += ApplyCellStyle;
+        }
+
+        public iGRowCellCollection Cells { get; private set; }
+
+        /// <summary>The style of all the row's cells; a disabled row can't be edited and is greyed.</summary>
+        public iGCellStyle CellStyle { get; private set; }
+
+        public object Tag { get; set; }
+
+        private void ApplyCellStyle()
+        {
+            bool bEnabled = CellStyle.Enabled != iGBool.False;
+            m_oRow.ReadOnly = !bEnabled || CellStyle.ReadOnly == iGBool.True;
+            m_oRow.DefaultCellStyle.ForeColor = bEnabled ? Color.Empty : SystemColors.GrayText;
+        }
+    }
+}

@@ -1,0 +1,27 @@
+// Stand-in for 10Tec iGrid's cells of a row (see iGrid.cs), found by column key or index.
+using System.Windows.Forms;
+
+namespace TenTec.Windows.iGridLib
+{
+    public class iGRowCellCollection
+    {
+        private readonly iGrid m_oOwner;
+        private readonly DataGridViewRow m_oRow;
+
+        internal iGRowCellCollection(iGrid owner, DataGridViewRow row)
+        {
+            m_oOwner = owner;
+            m_oRow = row;
+        }
+
+        public iGCell this[string colKey]
+        {
+            get { return new iGCell(m_oOwner, m_oRow.Cells[colKey]); }
+        }
+
+        public iGCell this[int colIndex]
+        {
+            get { return new iGCell(m_oOwner, m_oRow.Cells[colIndex]); }
+        }
+    }
+}

@@ -1,0 +1,44 @@
+// Stand-in for 10Tec iGrid's selected rows (see iGrid.cs).
+using System.Windows.Forms;
+
+namespace TenTec.Windows.iGridLib
+{
+    public class iGSelectedRowsCollection
+    {
+        private readonly iGrid m_oOwner;
+
+        internal iGSelectedRowsCollection(iGrid owner)
+        {
+            m_oOwner = owner;
+        }
+
+        /// <summary>The rows that are selected or hold a selected cell.</summary>
+        public int Count
+        {
+            get
+            {
+                int nCount = 0;
+                foreach (DataGridViewRow row in m_oOwner.Grid.Rows)
+                {
+                    if (row.Selected || IsAnyCellSelected(row))
+                    {
+                        nCount++;
+                    }
+                }
+                return nCount;
+            }
+        }
+
+        private static bool IsAnyCellSelected(DataGridViewRow row)
+        {
+            foreach (DataGridViewCell cell in row.Cells)
+            {
+                if (cell.Selected)
+                {
+                    return true;
+                }
+            }
+            return false;
+        }
+    }
+}

@@ -1,0 +1,138 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using ResourceSchedulingClassLibrary;
+using TormeVex;
+using TormeVex.Quotation;
+using WeltaRia.ProgrammingPoints;
+using ZALDETIA.ApplicationConfiguration;
+
+namespace ResourceScheduling.Tests
+{
+    /// <summary>The scheduling server: hands out the tables it holds and records what is written.</summary>
+    internal class FakeSchedulingData : IResourceSchedulingDataAccess
+    {
+        public DataTable Charges = new DataTable();
+        public DataTable HeldItems = new DataTable();
+        public readonly List<object[]> Calls = new List<object[]>();
+
+        public DataTable GetLineItemInstallationChargesForQuote(Guid QuoteID, UserContexts userContext)
+        {
+            Calls.Add(new object[] { "Charges", QuoteID, userContext });
+            return Charges;
+        }
+
+        public DataTable GetSchedulableHeldItemsForQuote(Guid gQuoteID)
+        {
+            Calls.Add(new object[] { "HeldItems", gQuoteID });
+            return HeldItems;
+        }
+
+        public void UpdateSchedulableHeldItemsForQuote(DataTable oData)
+        {
+            Calls.Add(new object[] { "UpdateHeldItems", oData });
+        }
+
+        public void CancelAppointment(AppointmentObject oAppointment, int UserContext)
+        {
+            Calls.Add(new object[] { "Cancel", oAppointment, UserContext });
+        }
+    }
+
+    /// <summary>A customer's hook that lets only the listed users service quotes.</summary>
+    internal class OnlyUsers : AProgrammingPoints
+    {
+        public List<string> Allowed;
+        public GetUsersToServiceQuoteParameters Asked;
+
+        public override GetUsersToServiceQuoteResultsParameters GetUsersToServiceQuote(GetUsersToServiceQuoteParameters parameters)
+        {
+            Asked = parameters;
+            return new GetUsersToServiceQuoteResultsParameters { UserIdList = Allowed };
+        }
+    }
+
+    /// <summary>The quote store, holding quotes by number.</summary>
+    internal class FakeQuotes : ZALDETIA.IDataAccess.IDataAccess
+    {
+        public readonly Dictionary<string, clsQuotation> Quotes = new Dictionary<string, clsQuotation>();
+
+        public bool LoadQuote(ref clsQuotation oQD, string QuoteNumber)
+        {
+            clsQuotation quote;
+            if (!Quotes.TryGetValue(QuoteNumber, out quote))
+                return false;
+            oQD = quote;
+            return true;
+        }
+
+        public bool LoadQuote(ref clsQuotation oQD) { throw new NotSupportedException(); }
+        public bool AddSmartQuote(clsQuotation quote, Guid userID, out Guid quoteHistoryID) { throw new NotSupportedException(); }
+        public bool DeleteLineItemMaster(Guid oIMid, Guid QuoteID) { throw new NotSupportedException(); }
+        public ExcludedDatesList GetAllExcludedDates() { throw new NotSupportedException(); }
+        public bool LockQuoteExclusive(Guid quoteID, Guid userID) { throw new NotSupportedException(); }
+        public string GetLockUserName(Guid QuoteID) { throw new NotSupportedException(); }
+        public void UnlockQuote(Guid quoteID, Guid userID) { throw new NotSupportedException(); }
+        public WorkflowGroupList GetAllWorkflowGroups() { throw new NotSupportedException(); }
+        public string GetClientExtraField(Guid ClientID, int Field) { throw new NotSupportedException(); }
+        public List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName) { throw new NotSupportedException(); }
+        public int GetPublishVersion(int brandID, int pkVersion) { throw new NotSupportedException(); }
+    }
+
+    internal static class Ui
+    {
+        /// <summary>
+        /// Runs act and closes each modal dialog it opens with the result that answer gives; returns
+        /// what each dialog said (a message box's text, else its title).
+        /// </summary>
+        public static List<string> Run(Action act, Func<Form, DialogResult> answer)
+        {
+            List<string> seen = new List<string>();
+            HashSet<Form> handled = new HashSet<Form>();
+            Timer timer = new Timer { Interval = 20 };
+            timer.Tick += (s, e) =>
+            {
+                foreach (Form form in Application.OpenForms.Cast<Form>().ToList())
+                {
+                    if (form.Modal && form.Visible && handled.Add(form))
+                    {
+                        FieldInfo text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
+                        seen.Add(text != null ? (string)text.GetValue(form) : form.Text);
+                        form.DialogResult = answer(form);
+                    }
+                }
+            };
+            timer.Start();
+            try
+            {
+                act();
+            }
+            finally
+            {
+                timer.Dispose();
+            }
+            return seen;
+        }
+
+        public static T Get<T>(object owner, string name)
+        {
+            return (T)owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
+        }
+
+        /// <summary>The settings as the scheduler builds them from the shared configuration file.</summary>
+        public static ResourceSchedulingConfiguration Config(string attributes)
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "ResourceSchedulingTests-" + Guid.NewGuid());
+            Directory.CreateDirectory(folder);
+            File.WriteAllText(Path.Combine(folder, clsApplicationConfiguration.IPConfigFileName), "<Config " + attributes + " />");
+            clsApplicationConfiguration appConfig = new clsApplicationConfiguration(folder);
+            Directory.Delete(folder, true);
+            return new ResourceSchedulingConfiguration(appConfig, false, "", 30, Color.Lavender, false, false, false, false, false, false);
+        }
+    }
+}
