@@ -351,7 +351,9 @@ namespace TormeVex
     {
         None = 0,
         NeedCAD = 1,
-        NeedMaterial = 2
+        NeedMaterial = 2,
+        Complete = 3,
+        Incomplete = 4
     }
 
     public enum ConfiguratorClasses

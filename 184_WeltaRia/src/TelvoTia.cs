@@ -2,8 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Text;
 using System.IO;
-using ZALDETIA.DataLayer;
-using ZALDETIA.Language;
 using System.Reflection;
 using TormeVex;
 using TormeVex.Brands;

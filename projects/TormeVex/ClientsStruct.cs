@@ -16,6 +16,8 @@ namespace TormeVex
         public string DisclaimerPreference;
         public string Lot;
         public int CustAccountID;
+        /// <summary>The job the quote is for, as the signatures on its documents name it.</summary>
+        public string JobName;
 
         /// <summary>The name, phone and e-mail shown for the contact.</summary>
         public string ContactName, ContactPhone, ContactEmail;

@@ -21,5 +21,14 @@ namespace ZALDETIA.Controls.PropControl
         public bool Locked { get; set; }
         public Color BackGroundColor { get; set; } = SystemColors.Window;
         public object Tag { get; set; }
+
+        /// <summary>The row's label: the same text as Name.</summary>
+        public string Label { get { return Name; } set { Name = value; } }
+
+        /// <summary>The row's value: the same text as Value.</summary>
+        public string Attribute { get { return Value; } set { Value = value; } }
+
+        /// <summary>The icons a DropDownImageList row shows beside its value.</summary>
+        public System.Windows.Forms.ImageList ImageListIcon { get; } = new System.Windows.Forms.ImageList();
     }
 }

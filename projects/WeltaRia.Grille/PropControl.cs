@@ -35,6 +35,40 @@ namespace ZALDETIA.Controls.PropControl
         /// <summary>The ID of the row being edited.</summary>
         public Guid SelectedID { get; set; }
 
+        public delegate void OnPropControlButtonClick(object sender, PropChangeEventArgs e);
+        /// <summary>Raised by the button of a ButtonEdit row.</summary>
+        public event OnPropControlButtonClick ButtonClick;
+        /// <summary>Raised when a row's editor is entered.</summary>
+        public event OnPropertyChangeHandler PropertySelected;
+
+        /// <summary>The categories added since the last ClearMe, each with its rows, in order.</summary>
+        public List<PropCategoryItem> Categories
+        {
+            get
+            {
+                List<PropCategoryItem> list = new List<PropCategoryItem>();
+                foreach (KeyValuePair<Guid, string> category in categories)
+                    list.Add(new PropCategoryItem(category.Key, category.Value, attributes[category.Key]));
+                return list;
+            }
+        }
+
+        /// <summary>Joins a row's editor to PropertySelected and, for a ButtonEdit row, adds its button.</summary>
+        protected override void OnControlAdded(ControlEventArgs e)
+        {
+            base.OnControlAdded(e);
+            PropAttributeItem item = e.Control.Tag as PropAttributeItem;
+            if (item == null)
+                return;
+            e.Control.Enter += delegate { if (PropertySelected != null) PropertySelected(this, new PropChangeEventArgs(item, item.Value)); };
+            if (item.Type == PropAttributeType.ButtonEdit)
+            {
+                Button button = new Button { Text = "...", Dock = DockStyle.Right, Width = RowHeight };
+                button.Click += delegate { if (ButtonClick != null) ButtonClick(this, new PropChangeEventArgs(item, item.Value)); };
+                e.Control.Controls.Add(button);
+            }
+        }
+
         public Guid AddCategory(string name)
         {
             Guid id = Guid.NewGuid();

@@ -33,5 +33,23 @@ namespace WeltaRia.ProgrammingPoints
         {
             return new GetUsersToServiceQuoteResultsParameters();
         }
+
+        /// <summary>
+        /// Lets the customer e-mail the report shown in the report viewer; a Message it sets is shown
+        /// afterwards. By default nothing is sent.
+        /// </summary>
+        public virtual void SendEmailFromReportForm(ReportFormIntegrationParameters parameters)
+        {
+        }
+
+        /// <summary>
+        /// Lets the customer print the special order contract of the report viewer's quote. Returns
+        /// true when it printed (the quote is then saved); otherwise its Message is shown, or the user
+        /// is offered to add a contact when it sets DisplayAddContactMessage. By default nothing prints.
+        /// </summary>
+        public virtual bool PrintSpecialOrderContractFromReportForm(ReportFormIntegrationParameters parameters)
+        {
+            return false;
+        }
     }
 }

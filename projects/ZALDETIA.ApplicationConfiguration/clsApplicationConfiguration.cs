@@ -128,6 +128,11 @@ namespace ZALDETIA.ApplicationConfiguration
         public string LocalUserDatabase { get; private set; }
         /// <summary>Whether the hash codes of the configurator's global changes and preferences are logged.</summary>
         public bool EnableConfiguratorPreferencesHashcodeLogging { get; private set; }
+        /// <summary>How many windows, grille applications, grille patterns and PK library classes a limited PK cache keeps (0: all).</summary>
+        public int PKCacheWindowLimit { get; private set; }
+        public int PKCacheGrilleAppLimit { get; private set; }
+        public int PKCacheGrillePatternLimit { get; private set; }
+        public int PKCachePKLibraryLimit { get; private set; }
 
         /// <summary>
         /// The local Braberen database: Braberen.sdf, else Braberen.mdb, beside this assembly, or in
@@ -170,6 +175,33 @@ namespace ZALDETIA.ApplicationConfiguration
         /// <summary>The assembly and class of a customer's own control drawn under each line; empty for none.</summary>
         public string WPFCustomLineItemControlAssembly { get; private set; } = string.Empty;
         public string WPFCustomLineItemControlClass { get; private set; } = string.Empty;
+
+        /// <summary>Whether a report may be exported to PDF, RTF, text or TIFF.</summary>
+        public bool AllowPdfExportForReports { get; private set; }
+        public bool AllowRtfExportForReports { get; private set; }
+        public bool AllowTextExportForReports { get; private set; }
+        public bool AllowTiffExportForReports { get; private set; }
+        /// <summary>Whether reports are sent through the e-mail queue, from the report viewer's Email item.</summary>
+        public bool UseEmailQueueForReports { get; private set; }
+        /// <summary>How many seconds a report may run; 0 for no limit.</summary>
+        public int ActiveReportsTimeout { get; private set; }
+        /// <summary>Whether the report viewer shows the buttons that e-mail the report and print the special order contract.</summary>
+        public bool DisplaySpecialReportButtons { get; private set; }
+        /// <summary>What the system calls a retail quote, and a contact.</summary>
+        public string SystemNameRetailQuoteSingularCaps { get; private set; } = string.Empty;
+        public string SystemNameContactSingular { get; private set; } = string.Empty;
+        /// <summary>Whether a user who is not the manufacturer's keeps quotes only locally.</summary>
+        public bool ExternalUserAlwaysSaveQuotesLocalOnly { get; private set; }
+        /// <summary>The report viewer's external application: its button's caption, its path and its two parameters.</summary>
+        public string ReportingExternalAppLaunchButtonCaption1 { get; private set; } = string.Empty;
+        public string ReportingExternalAppLaunchPath1 { get; private set; } = string.Empty;
+        public string ReportingExternalAppLaunch1Parameter1 { get; private set; } = string.Empty;
+        public string ReportingExternalAppLaunch1Parameter2 { get; private set; } = string.Empty;
+        /// <summary>The name of the customer's programming point assembly, without .dll.</summary>
+        public string ProgrammingPointAssembly { get; private set; } = string.Empty;
+        /// <summary>The size of a signature box when a document is signed in tablet mode.</summary>
+        public int TouchQuoteSignatureWidth { get; private set; }
+        public int TouchQuoteSignatureHeight { get; private set; }
 
         private string m_sAdditionalUnitPromotionalText;
 
@@ -322,6 +354,10 @@ namespace ZALDETIA.ApplicationConfiguration
                     break;
                 case "LocalUserDatabase": LocalUserDatabase = sValue; break;
                 case "EnableConfiguratorPreferencesHashcodeLogging": EnableConfiguratorPreferencesHashcodeLogging = bValue; break;
+                case "PKCacheWindowLimit": if (int.TryParse(sValue, out int iWindowLimit)) PKCacheWindowLimit = iWindowLimit; break;
+                case "PKCacheGrilleAppLimit": if (int.TryParse(sValue, out int iGrilleAppLimit)) PKCacheGrilleAppLimit = iGrilleAppLimit; break;
+                case "PKCacheGrillePatternLimit": if (int.TryParse(sValue, out int iGrillePatternLimit)) PKCacheGrillePatternLimit = iGrillePatternLimit; break;
+                case "PKCachePKLibraryLimit": if (int.TryParse(sValue, out int iPKLibraryLimit)) PKCachePKLibraryLimit = iPKLibraryLimit; break;
                 case "ProjectLevelDataForOpportunities": ProjectLevelDataForOpportunities = bValue; break;
                 case "ShowPromotionalCustomerPricing": ShowPromotionalCustomerPricing = bValue; break;
                 case "ShowCustomerListPriceOnLineItemMaster": ShowCustomerListPriceOnLineItemMaster = bValue; break;
@@ -342,6 +378,41 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "WPFCustomLineItemControlAssembly": WPFCustomLineItemControlAssembly = sValue; break;
                 case "WPFCustomLineItemControlClass": WPFCustomLineItemControlClass = sValue; break;
                 case "AdditionalUnitPromotionalText": m_sAdditionalUnitPromotionalText = sValue; break;
+                case "AllowPdfExportForReports": AllowPdfExportForReports = bValue; break;
+                case "AllowRtfExportForReports": AllowRtfExportForReports = bValue; break;
+                case "AllowTextExportForReports": AllowTextExportForReports = bValue; break;
+                case "AllowTiffExportForReports": AllowTiffExportForReports = bValue; break;
+                case "UseEmailQueueForReports": UseEmailQueueForReports = bValue; break;
+                case "ActiveReportsTimeout":
+                    int iTimeout;
+                    if (int.TryParse(sValue, out iTimeout))
+                    {
+                        ActiveReportsTimeout = iTimeout;
+                    }
+                    break;
+                case "DisplaySpecialReportButtons": DisplaySpecialReportButtons = bValue; break;
+                case "SystemNameRetailQuoteSingularCaps": SystemNameRetailQuoteSingularCaps = sValue; break;
+                case "SystemNameContactSingular": SystemNameContactSingular = sValue; break;
+                case "ExternalUserAlwaysSaveQuotesLocalOnly": ExternalUserAlwaysSaveQuotesLocalOnly = bValue; break;
+                case "ReportingExternalAppLaunchButtonCaption1": ReportingExternalAppLaunchButtonCaption1 = sValue; break;
+                case "ReportingExternalAppLaunchPath1": ReportingExternalAppLaunchPath1 = sValue; break;
+                case "ReportingExternalAppLaunch1Parameter1": ReportingExternalAppLaunch1Parameter1 = sValue; break;
+                case "ReportingExternalAppLaunch1Parameter2": ReportingExternalAppLaunch1Parameter2 = sValue; break;
+                case "ProgrammingPointAssembly": ProgrammingPointAssembly = sValue; break;
+                case "TouchQuoteSignatureWidth":
+                    int iSignatureWidth;
+                    if (int.TryParse(sValue, out iSignatureWidth))
+                    {
+                        TouchQuoteSignatureWidth = iSignatureWidth;
+                    }
+                    break;
+                case "TouchQuoteSignatureHeight":
+                    int iSignatureHeight;
+                    if (int.TryParse(sValue, out iSignatureHeight))
+                    {
+                        TouchQuoteSignatureHeight = iSignatureHeight;
+                    }
+                    break;
             }
         }
     }

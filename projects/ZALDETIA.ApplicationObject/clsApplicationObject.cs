@@ -16,8 +16,14 @@ namespace ZALDETIA.ApplicationObject
         /// <summary>The data access the client works against: the local store or the server database.</summary>
         public ZALDETIA.IDataAccess.IDataAccess DataAccess { get; set; }
 
+        /// <summary>The local store's data access: its database and quote files.</summary>
+        public ZALDETIA.LocalDataAccess.clsDataAccess LocalDataAccess { get; set; }
+
         /// <summary>The server database's data access.</summary>
         public ZALDETIA.IDataAccess.ARemoteDataAccessSQL RemoteDataAccessSQL { get; set; }
+
+        /// <summary>The client's data access through the quote web service.</summary>
+        public ZALDETIA.RemoteDataAccess.RemoteDataAccess RemoteDataAccess { get; set; }
 
         /// <summary>The folder the application runs from.</summary>
         public string AppPath { get; set; } = System.AppDomain.CurrentDomain.BaseDirectory;

@@ -124,6 +124,15 @@ namespace ZALDETIA.RemoteDataAccess
             return eResult;
         }
 
+        /// <summary>Asks the server whether, and why, the quote is locked; the reason comes back in Reason.</summary>
+        public ReturnCodes IsQuoteLocked(Guid QuoteID, ref int Reason)
+        {
+            using (sQuoteService.QuoteService oService = CreateQuoteService())
+            {
+                return oService.IsQuoteLocked(QuoteID, ref Reason);
+            }
+        }
+
         /// <summary>The clients the user may work with.</summary>
         public ReturnCodes GetClientsForUser(Guid UserID, bool IncludeInactive, bool IncludeProspects, ref NameGUIDList Clients)
         {

@@ -85,6 +85,9 @@ namespace ZALDETIA.User
 
         public string UserName { get; set; }
 
+        /// <summary>The user's full name, as the documents the user signs show it.</summary>
+        public string UserFullName { get; set; }
+
         /// <summary>The context the user works in; the data access sends it with its queries.</summary>
         public TormeVex.UserContexts UserContext { get; set; }
 

@@ -48,6 +48,9 @@ namespace ZALDETIA.IDataAccess
 
         public abstract string GetLockUserName(Guid QuoteID);
 
+        /// <summary>Whether, and why, the quote is locked.</summary>
+        public abstract LockReason QuoteLocked(Guid QuoteID);
+
         public abstract void UnlockQuote(Guid quoteID, Guid userID);
 
         public abstract TormeVex.WorkflowGroupList GetAllWorkflowGroups();

@@ -32,6 +32,15 @@ namespace DataDynamics.ActiveReports.DataSources
             }
         }
 
+        /// <summary>Every record: the nodes RecordsetPattern selects (the document alone when none is set).</summary>
+        public XmlNodeList Records()
+        {
+            XmlDocument doc = new XmlDocument();
+            doc.XmlResolver = null;
+            doc.Load(FileURL);
+            return doc.SelectNodes(string.IsNullOrEmpty(RecordsetPattern) ? "/" : RecordsetPattern);
+        }
+
         /// <summary>The nodes the XPath selects when asList, else the text of the first one (null when none).</summary>
         public object Field(string xPath, bool asList)
         {

@@ -46,6 +46,7 @@ namespace GarbeLia.Tests
             public override bool AddSmartLineItemMaster(Guid QuoteID, clsLineItemMaster oIM, Guid quoteHistoryID, bool ForceSaveAllLines, DateTime? quoteLastModified, HistoryAction? overrideHistoryAction, QuoteHashCodeTypeVersion? quoteHashCodeTypeVersion) { throw new InvalidOperationException(); }
             public override bool LockQuoteExclusive(Guid quoteID, Guid userID) { throw new InvalidOperationException(); }
             public override string GetLockUserName(Guid QuoteID) { throw new InvalidOperationException(); }
+            public override LockReason QuoteLocked(Guid QuoteID) { throw new InvalidOperationException(); }
             public override void UnlockQuote(Guid quoteID, Guid userID) { throw new InvalidOperationException(); }
             public override WorkflowGroupList GetAllWorkflowGroups() { throw new InvalidOperationException(); }
             public override TaskList GetAllTasks(bool customProcess) { throw new InvalidOperationException(); }

@@ -55,6 +55,7 @@ namespace ZALDETIA.WorkflowProject.Tests
         }
 
         public override string GetLockUserName(Guid QuoteID) { return UserNames[Locks[QuoteID]]; }
+        public override LockReason QuoteLocked(Guid QuoteID) { throw new NotSupportedException(); }
 
         public override string GetQuoteNumber(Guid QuoteID)
         {

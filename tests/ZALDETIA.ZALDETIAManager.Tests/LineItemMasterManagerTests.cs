@@ -56,6 +56,7 @@ namespace ZALDETIA.ZALDETIAManager.Tests
             public override TormeVex.NameValue.NameGUIDList GetAllClientsForUser(Guid UserID, bool bManufacturer) { throw new InvalidOperationException(); }
             public override bool LockQuoteExclusive(Guid quoteID, Guid userID) { throw new InvalidOperationException(); }
             public override string GetLockUserName(Guid QuoteID) { throw new InvalidOperationException(); }
+            public override LockReason QuoteLocked(Guid QuoteID) { throw new InvalidOperationException(); }
             public override string GetQuoteNumber(Guid QuoteID) { throw new InvalidOperationException(); }
             public override string GetClientExtraField(Guid ClientID, int Field) { throw new InvalidOperationException(); }
             public override List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName) { throw new InvalidOperationException(); }

@@ -53,7 +53,7 @@ namespace WeltaRia
 		/// </summary>
 		private System.ComponentModel.Container components = null;
 
-		public formUserImportExport(Icon icon, ApplicationObject.clsApplicationObject appObject)
+		public formUserImportExport(Icon icon, ZALDETIA.ApplicationObject.clsApplicationObject appObject)
 		{
 			//
 			// Required for Windows Form Designer support
@@ -81,13 +81,13 @@ namespace WeltaRia
                 sAppPath = GetType().Assembly.Location;
                 // Strips the file name from the assembly path, leaving the folder without a
                 // trailing backslash, which is why every later path adds one.
-                sAppPath =  sAppPath.Substring(0, sAppPath.LastIndexOf(@"\"));
+                sAppPath =  Path.GetDirectoryName(sAppPath);
                 sBlankDBPath = AppObject.AppConfig.TerminalServerDatabaseDirectory ;
             }
             else
             {
                 sBlankDBPath = GetType().Assembly.Location;
-                sBlankDBPath = sBlankDBPath.Substring(0, sBlankDBPath.LastIndexOf(@"\"));
+                sBlankDBPath = Path.GetDirectoryName(sBlankDBPath);
                 sAppPath = sBlankDBPath;
             }
 		}
@@ -363,7 +363,7 @@ namespace WeltaRia
 
 			enc = new Encryption();
 			String tmp = GetType().Assembly.Location;
-			tmp = tmp.Substring(0, tmp.LastIndexOf(@"\"));
+			tmp = Path.GetDirectoryName(tmp);
 			fileName = tmp + @"\UserImportTables.xml.enc";
 
 			// The table list for imports comes from an encrypted XML file next to the assembly; it
@@ -378,7 +378,7 @@ namespace WeltaRia
 		{
 			// Users are listed only when the blank template is present, because export cannot work
 			// without it.
-			if (File.Exists(sBlankDBPath + @"\ExportUser.mdb"))
+			if (File.Exists(Path.Combine(sBlankDBPath, "ExportUser.mdb")))
 			{
 				listView1.BeginUpdate();
 				listView1.Items.Clear();

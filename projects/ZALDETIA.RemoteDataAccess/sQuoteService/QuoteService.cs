@@ -60,6 +60,14 @@ namespace ZALDETIA.RemoteDataAccess.sQuoteService
             return (ReturnCodes)results[0];
         }
 
+        [SoapDocumentMethod("http://tempuri.org/IsQuoteLocked", RequestNamespace = "http://tempuri.org/", ResponseNamespace = "http://tempuri.org/", Use = SoapBindingUse.Literal, ParameterStyle = SoapParameterStyle.Wrapped)]
+        public ReturnCodes IsQuoteLocked(System.Guid quoteID, ref int reason)
+        {
+            object[] results = this.Invoke("IsQuoteLocked", new object[] { quoteID, reason });
+            reason = (int)results[1];
+            return (ReturnCodes)results[0];
+        }
+
         [SoapDocumentMethod("http://tempuri.org/GetClientsForUser", RequestNamespace = "http://tempuri.org/", ResponseNamespace = "http://tempuri.org/", Use = SoapBindingUse.Literal, ParameterStyle = SoapParameterStyle.Wrapped)]
         public ReturnCodes GetClientsForUser(System.Guid userID, bool includeInactive, bool includeProspects, ref TormeVex.NameValue.NameGUID[] clients)
         {

@@ -1,0 +1,101 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Threading;
+using System.Xml;
+using System.Xml.XPath;
+using DataDynamics.ActiveReports;
+using DataDynamics.ActiveReports.DataSources;
+using TormeVex;
+
+namespace ZALDETIA.ActiveReports
+{
+    /// <summary>
+    /// A report of the engine: its layout (the report's XML definition) bound to the XML data file at
+    /// Path, whose records RecordSetPattern selects.
+    /// </summary>
+    public class ActiveReportWrapper : IDisposable
+    {
+        private readonly DataDynamics.ActiveReports.ActiveReport m_oReport = new DataDynamics.ActiveReports.ActiveReport();
+        private readonly string m_sPath;
+
+        public ActiveReportWrapper(ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences, string XMLDefinition, string RecordSetPattern, string Path)
+        {
+            this.LayoutType = LayoutType;
+            this.ScriptReferences = ScriptReferences;
+            m_sPath = Path;
+            using (XmlReader reader = XmlReader.Create(new StringReader(XMLDefinition)))
+            {
+                m_oReport.LoadLayout(reader);
+            }
+            m_oReport.DataSource = new XMLDataSource { FileURL = Path, RecordsetPattern = RecordSetPattern };
+        }
+
+        public ActiveReportLayoutType LayoutType { get; private set; }
+        public List<ScriptReference> ScriptReferences { get; private set; }
+
+        /// <summary>Why the last run did not complete (an expression that failed, or the timeout); null when it did.</summary>
+        public string ExpressionErrorMessage { get; private set; }
+
+        internal DataDynamics.ActiveReports.ActiveReport Report { get { return m_oReport; } }
+
+        /// <summary>Sets each subreport of the layout to the report of AllActiveReports with its name, with its own subreports.</summary>
+        public void LoadSubReports(ActiveReportList AllActiveReports)
+        {
+            foreach (SubReport oSubReport in m_oReport.SubReports)
+            {
+                TormeVex.ActiveReport oDefinition = AllActiveReports.Find(r => r.Name == oSubReport.ReportName);
+                if (oDefinition != null)
+                {
+                    ActiveReportWrapper oSub = new ActiveReportWrapper(oDefinition.LayoutType, oDefinition.ScriptReferences, oDefinition.Definition, oDefinition.RecordSetPattern, m_sPath);
+                    oSub.LoadSubReports(AllActiveReports);
+                    oSubReport.Report = oSub.Report;
+                }
+            }
+        }
+
+        /// <summary>
+        /// Runs the report, for at most TimeoutSeconds when that is above 0. A run that times out is
+        /// cancelled, and one whose expression fails stops; ExpressionErrorMessage then tells why, unless
+        /// InBackground, where the failure is thrown.
+        /// </summary>
+        public void RunReport(int? TimeoutSeconds, bool InBackground)
+        {
+            ExpressionErrorMessage = null;
+            Exception oFailure = null;
+            Thread oRun = new Thread(() =>
+            {
+                try { m_oReport.Run(); }
+                catch (Exception e) { oFailure = e; }
+            }) { IsBackground = true };
+            oRun.Start();
+            if (TimeoutSeconds > 0 && !oRun.Join(TimeoutSeconds.Value * 1000))
+            {
+                m_oReport.Cancel();
+                oRun.Join();
+                oFailure = new TimeoutException(string.Format("The report did not finish within {0} seconds.", TimeoutSeconds));
+            }
+            oRun.Join();
+            if (oFailure is XPathException || oFailure is TimeoutException)
+            {
+                if (InBackground)
+                    throw oFailure;
+                ExpressionErrorMessage = oFailure.Message;
+            }
+            else if (oFailure != null)
+            {
+                throw new ApplicationException(oFailure.Message, oFailure);
+            }
+        }
+
+        public ActiveReportDocument GetDocument()
+        {
+            return new ActiveReportDocument(m_oReport.Document, LayoutType);
+        }
+
+        public void Dispose()
+        {
+            m_oReport.Dispose();
+        }
+    }
+}

@@ -1,0 +1,10 @@
+namespace ZALDETIA.IDataAccess
+{
+    /// <summary>Why a quote can or cannot be changed by the user, as the server tells it.</summary>
+    public enum LockReason
+    {
+        NotLocked,
+        /// <summary>The user keeps quotes only locally, so the server holds no lock for it.</summary>
+        ExternalUserAlwaysSaveQuotesLocalOnly
+    }
+}

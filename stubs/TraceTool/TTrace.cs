@@ -1,0 +1,16 @@
+// Stand-in for the TraceTool library (TraceTool.dll), which no package serves: only the members
+// the built code calls. Messages go to System.Diagnostics.Trace instead of the trace viewer.
+namespace TraceTool
+{
+    /// <summary>The trace entry points.</summary>
+    public static class TTrace
+    {
+        private static readonly TraceNode m_oDebug = new TraceNode("Debug");
+
+        /// <summary>The debug trace.</summary>
+        public static TraceNode Debug
+        {
+            get { return m_oDebug; }
+        }
+    }
+}
