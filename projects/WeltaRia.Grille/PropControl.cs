@@ -8,7 +8,7 @@ namespace ZALDETIA.Controls.PropControl
     /// <summary>
     /// A list of named values under category headings: a list value is picked from a drop-down,
     /// another is typed (Enter or leaving the box commits it). Each change raises PropertyChanged.
-    /// Rows are added with AddCategory/AddCategoryAttribute and shown by UpdateMe.
+    /// Rows are added with AddCategory/AddCategoryAttribute and shown as they are added; UpdateMe redraws them.
     /// </summary>
     public class PropControl : UserControl
     {
@@ -80,6 +80,7 @@ namespace ZALDETIA.Controls.PropControl
         public void AddCategoryAttribute(Guid categoryID, ref PropAttributeItem item)
         {
             attributes[categoryID].Add(item);
+            UpdateMe();
         }
 
         public void ClearMe()
@@ -105,7 +106,7 @@ namespace ZALDETIA.Controls.PropControl
             }
         }
 
-        /// <summary>Shows the rows added since the last ClearMe.</summary>
+        /// <summary>Redraws the rows added since the last ClearMe.</summary>
         public void UpdateMe()
         {
             SuspendLayout();
@@ -119,7 +120,7 @@ namespace ZALDETIA.Controls.PropControl
                 foreach (PropAttributeItem item in attributes[category.Key])
                 {
                     Controls.Add(new Label { Text = item.Name, Location = new Point(8, y + 3), Size = new Size(labelWidth - 8, RowHeight - 3) });
-                    Control editor = item.Type == PropAttributeType.List ? (Control)ListEditor(item) : TextEditor(item);
+                    Control editor = item.Type == PropAttributeType.List || item.Type == PropAttributeType.DropDownList ? (Control)ListEditor(item) : TextEditor(item);
                     editor.Tag = item;
                     editor.Enabled = !item.Locked;
                     editor.BackColor = item.BackGroundColor;
