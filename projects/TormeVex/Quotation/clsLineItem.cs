@@ -80,5 +80,37 @@ namespace TormeVex.Quotation
         /// <summary>The line's extra data XML, zipped.</summary>
         public byte[] ExtraDataNative { get; set; }
         public ChargeList InstallationCharges { get; set; } = new ChargeList();
+        public bool OverrideCustomerPrice { get; set; }
+
+        /// <summary>
+        /// A copy of the line item and its sub-lines; each copy gets a new ID unless keepLineItemIDs,
+        /// and loses its drawing unless keepDrawingData.
+        /// </summary>
+        public clsLineItem SmartClone(bool keepLineItemIDs, bool keepDrawingData)
+        {
+            clsLineItem clone = new clsLineItem();
+            foreach (System.Reflection.PropertyInfo property in typeof(clsLineItem).GetProperties())
+            {
+                if (property.CanRead && property.CanWrite)
+                {
+                    property.SetValue(clone, property.GetValue(this));
+                }
+            }
+            if (!keepLineItemIDs)
+            {
+                clone.LineItemID = Guid.NewGuid();
+            }
+            if (!keepDrawingData)
+            {
+                clone.SerializedDrawingPrimesNative = null;
+            }
+            ExtraFields.CopyTo(clone.ExtraFields, 0);
+            clone.Warranties.AddRange(Warranties);
+            foreach (clsLineItem subLine in LineItems)
+            {
+                clone.LineItems.Add(subLine.SmartClone(keepLineItemIDs, keepDrawingData));
+            }
+            return clone;
+        }
     }
 }

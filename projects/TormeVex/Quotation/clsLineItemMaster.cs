@@ -244,5 +244,93 @@ namespace TormeVex.Quotation
         /// <summary>The canceled state as stored; int.MinValue when it was never set.</summary>
         public int CanceledValue { get; set; } = int.MinValue;
         public LineItemMasterDealerVendor DealerVendor { get; set; } = new LineItemMasterDealerVendor();
+
+        /// <summary>Whether a line item, at any depth, has an overridden customer price, or, unless customerOnly, an overridden dealer price.</summary>
+        public bool HasOverRiddenPrice(bool customerOnly)
+        {
+            return GetAllLineItems().Exists(item => item.OverrideCustomerPrice || (!customerOnly && item.OverrideDealerPrice));
+        }
+
+        /// <summary>A copy of the line with a new ID and the given number; its line items are copied with new IDs.</summary>
+        public clsLineItemMaster SmartClone(int number)
+        {
+            clsLineItemMaster clone = new clsLineItemMaster();
+            foreach (System.Reflection.PropertyInfo property in typeof(clsLineItemMaster).GetProperties())
+            {
+                if (property.CanRead && property.CanWrite)
+                {
+                    property.SetValue(clone, property.GetValue(this));
+                }
+            }
+            clone.LineItemMasterID = Guid.NewGuid();
+            clone.Number = number;
+            clone.AssociatedProductGroups = new List<string>(AssociatedProductGroups);
+            clone.DrawingFileNames.AddRange(DrawingFileNames);
+            foreach (clsLineItem item in LineItems)
+            {
+                clone.LineItems.Add(item.SmartClone(false, true));
+            }
+            foreach (clsLineItemMaster sub in LineItemMasters)
+            {
+                clone.LineItemMasters.Add(sub.SmartClone(sub.Number));
+            }
+            return clone;
+        }
+
+        /// <summary>Drops the dealer price overrides of every line item, so the prices are worked out again.</summary>
+        public void RemoveOverriddenDealerPricing()
+        {
+            GetAllLineItems().ForEach(item => item.OverrideDealerPrice = false);
+        }
+
+        /// <summary>Drops the customer price overrides of every line item, so the prices are worked out again.</summary>
+        public void RemoveOverriddenCustomerPricing()
+        {
+            GetAllLineItems().ForEach(item => item.OverrideCustomerPrice = false);
+        }
+
+        /// <summary>Puts back the overridden dealer prices of a copy taken before they were removed, line item by line item in order.</summary>
+        public void RestoreOverriddenDealerPricing(clsLineItemMaster copy)
+        {
+            List<clsLineItem> items = GetAllLineItems();
+            List<clsLineItem> copied = copy.GetAllLineItems();
+            for (int i = 0; i < items.Count && i < copied.Count; i++)
+            {
+                if (copied[i].OverrideDealerPrice)
+                {
+                    items[i].OverrideDealerPrice = true;
+                    items[i].DealerPrice = copied[i].DealerPrice;
+                }
+            }
+        }
+
+        /// <summary>Puts back the overridden customer prices of a copy taken before they were removed, line item by line item in order.</summary>
+        public void RestoreOverriddenCustomerPricing(clsLineItemMaster copy)
+        {
+            List<clsLineItem> items = GetAllLineItems();
+            List<clsLineItem> copied = copy.GetAllLineItems();
+            for (int i = 0; i < items.Count && i < copied.Count; i++)
+            {
+                if (copied[i].OverrideCustomerPrice)
+                {
+                    items[i].OverrideCustomerPrice = true;
+                    items[i].CustomerPrice = copied[i].CustomerPrice;
+                }
+            }
+        }
+
+        /// <summary>Takes the service order line items off the line and returns them.</summary>
+        public List<clsLineItem> RemoveServiceLines()
+        {
+            List<clsLineItem> serviceLines = LineItems.FindAll(item => item.ConfiguratorType == ConfiguratorTypes.ServiceOrder);
+            LineItems.RemoveAll(serviceLines.Contains);
+            return serviceLines;
+        }
+
+        /// <summary>Puts service lines taken off by RemoveServiceLines back at the end of the line.</summary>
+        public void RestoreServiceLines(List<clsLineItem> serviceLines)
+        {
+            LineItems.AddRange(serviceLines);
+        }
     }
 }

@@ -1,0 +1,7 @@
+namespace TormeVex
+{
+    /// <summary>What a nomenclature PK test of a line produced.</summary>
+    public class NomenclaturePKTestResultData
+    {
+    }
+}

@@ -1,0 +1,11 @@
+namespace TormeVex
+{
+    public static class ParadigmPlus
+    {
+        /// <summary>Whether, and how, a configurator session runs as an assessment.</summary>
+        public enum AssessmentModes
+        {
+            None
+        }
+    }
+}
