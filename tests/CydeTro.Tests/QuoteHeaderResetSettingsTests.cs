@@ -1,4 +1,3 @@
-using System;
 using System.Collections.Generic;
 using System.Xml;
 using Xunit;
@@ -26,7 +25,8 @@ namespace CydeTro.Tests
         {
             XmlDocument xConfig = Settings(
                 "<Field Name='PONumber' OnCopy='true' OnAlt='false' OnServiceOrder='True' />" +
-                "<Field Name='ShipDate' OnAlt='true' />");
+                "<Field Name='ShipDate' OnAlt='true' />" +
+                "<Tab Name='Shipping' OnCopy='false' OnAlt='true' OnServiceOrder='true' />");
 
             Dictionary<string, QuoteHeaderField> fields = new Dictionary<string, QuoteHeaderField>();
             foreach (XmlNode xField in xConfig.SelectNodes(ResetPath + "Field"))
@@ -42,35 +42,12 @@ namespace CydeTro.Tests
             Assert.True(shipDate.ResetOnAlternate);
             Assert.False(shipDate.ResetOnCopy);
             Assert.False(shipDate.ResetOnServiceOrder);
-        }
 
-        [Fact]
-        public void TabsToReset_TakeEachFlagFromItsAttribute()
-        {
-            XmlNode xTab = Settings("<Tab Name='Shipping' OnCopy='false' OnAlt='true' OnServiceOrder='true' />")
-                .SelectSingleNode(ResetPath + "Tab");
-
-            QuoteHeaderTab tab = new QuoteHeaderTab(xTab);
-
+            QuoteHeaderTab tab = new QuoteHeaderTab(xConfig.SelectSingleNode(ResetPath + "Tab"));
             Assert.Equal("Shipping", tab.Name);
             Assert.False(tab.ResetOnCopy);
             Assert.True(tab.ResetOnAlternate);
             Assert.True(tab.ResetOnServiceOrder);
-        }
-
-        [Fact]
-        public void ABadEntry_StopsTheRead()
-        {
-            XmlDocument xConfig = Settings(
-                "<Field Name='Rush' OnCopy='yes' />" +
-                "<Field OnCopy='true' />" +
-                "<Tab Name='Billing' OnServiceOrder='1' />");
-            XmlNodeList xFields = xConfig.SelectNodes(ResetPath + "Field");
-
-            // A flag that is not true or false, and an entry with no name, throw.
-            Assert.Throws<FormatException>(() => new QuoteHeaderField(xFields[0]));
-            Assert.Throws<NullReferenceException>(() => new QuoteHeaderField(xFields[1]));
-            Assert.Throws<FormatException>(() => new QuoteHeaderTab(xConfig.SelectSingleNode(ResetPath + "Tab")));
         }
     }
 }

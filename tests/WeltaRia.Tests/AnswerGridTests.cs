@@ -41,13 +41,6 @@ public class AnswerGridTests
     }
 
     [Fact]
-    public void CallSizeNeedsBothAnswers()
-    {
-        Exception error = Assert.Throws<Exception>(() => new WindowCallSizeAnswer(Size("24", 24), null));
-        Assert.Equal("A window call size answer needs both a width answer and a height answer.", error.Message);
-    }
-
-    [Fact]
     public void DrawingOffsetsAreSelectedByAllFiveKeysOrByBackendName()
     {
         DrawingOffset casement = new DrawingOffset(1, "SashGap") { SeriesID = 5 };

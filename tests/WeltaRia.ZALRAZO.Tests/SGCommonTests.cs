@@ -110,11 +110,8 @@ namespace WeltaRia.ZALRAZO.Tests
             Assert.Equal(new[] { "Box Area: 3 sq in", "Perimeter: 20 in", "Type: Flat only" }, Category("Box Channel").AttributePropItems.Select(a => a.Attribute));
             Assert.Equal(new[] { "Area: 2 sq in", "Perimeter: 18 in", "Width: 1/4 only" }, Category("Spacer").AttributePropItems.Select(a => a.Attribute));
             Assert.Equal(new[] { "Loading Common tab ...", "" }, statuses);
-        }
 
-        [Fact]
-        public void AnEmptyDesignListsOnlyItsConfiguration()
-        {
+            // An empty design lists only its configuration.
             SGHelper.oSG = new TestGlass();
             common.Initialize();
             Assert.Equal(new[] { "Configuration" }, Props.Categories.Select(c => c.Name));

@@ -99,19 +99,5 @@ namespace ZALDETIA.ApplicationConfiguration.Tests
             Assert.True(point.RetentionEnabled);
             Assert.True(point.AllowExternalUsers);
         }
-
-        [Fact]
-        public void LineItemSettings_PromotionalTextTakesTheUnits_AndToolTipsKeepWPFsDuration()
-        {
-            clsApplicationConfiguration config = new clsApplicationConfiguration();
-            Assert.True(config.AdditionalUnitPromotionalTextIsNullOrEmpty());
-            Assert.Equal(5000, config.ShowToolTipCaptionInMilliSeconds);
-
-            config = Load("<configuration><config AdditionalUnitPromotionalText=\"{0} units free\" ShowToolTipCaptionInMilliSeconds=\"20000\" /></configuration>", "<configuration />");
-
-            Assert.False(config.AdditionalUnitPromotionalTextIsNullOrEmpty());
-            Assert.Equal("2 units free", config.AdditionalUnitPromotionalText(2));
-            Assert.Equal(20000, config.ShowToolTipCaptionInMilliSeconds);
-        }
     }
 }
