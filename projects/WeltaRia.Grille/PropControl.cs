@@ -20,6 +20,7 @@ namespace ZALDETIA.Controls.PropControl
         private readonly List<KeyValuePair<Guid, string>> categories = new List<KeyValuePair<Guid, string>>();
         private readonly Dictionary<Guid, List<PropAttributeItem>> attributes = new Dictionary<Guid, List<PropAttributeItem>>();
         private Guid savedSelectedID;
+        private int nextY;
 
         public PropControl()
         {
@@ -53,34 +54,23 @@ namespace ZALDETIA.Controls.PropControl
             }
         }
 
-        /// <summary>Joins a row's editor to PropertySelected and, for a ButtonEdit row, adds its button.</summary>
-        protected override void OnControlAdded(ControlEventArgs e)
-        {
-            base.OnControlAdded(e);
-            PropAttributeItem item = e.Control.Tag as PropAttributeItem;
-            if (item == null)
-                return;
-            e.Control.Enter += delegate { if (PropertySelected != null) PropertySelected(this, new PropChangeEventArgs(item, item.Value)); };
-            if (item.Type == PropAttributeType.ButtonEdit)
-            {
-                Button button = new Button { Text = "...", Dock = DockStyle.Right, Width = RowHeight };
-                button.Click += delegate { if (ButtonClick != null) ButtonClick(this, new PropChangeEventArgs(item, item.Value)); };
-                e.Control.Controls.Add(button);
-            }
-        }
-
         public Guid AddCategory(string name)
         {
             Guid id = Guid.NewGuid();
             categories.Add(new KeyValuePair<Guid, string>(id, name));
             attributes[id] = new List<PropAttributeItem>();
+            AddHeading(name);
             return id;
         }
 
+        /// <summary>A row of the last category added is shown at once; a row of an earlier one redraws the list.</summary>
         public void AddCategoryAttribute(Guid categoryID, ref PropAttributeItem item)
         {
             attributes[categoryID].Add(item);
-            UpdateMe();
+            if (categories[categories.Count - 1].Key == categoryID)
+                AddRow(item);
+            else
+                UpdateMe();
         }
 
         public void ClearMe()
@@ -88,6 +78,14 @@ namespace ZALDETIA.Controls.PropControl
             categories.Clear();
             attributes.Clear();
             Controls.Clear();
+            nextY = 0;
+        }
+
+        /// <summary>Redraws the rows, so that editors show values changed since they were added.</summary>
+        public override void Refresh()
+        {
+            UpdateMe();
+            base.Refresh();
         }
 
         public void SaveState()
@@ -111,28 +109,53 @@ namespace ZALDETIA.Controls.PropControl
         {
             SuspendLayout();
             Controls.Clear();
-            int y = 0;
-            int labelWidth = Math.Max(120, Width / 2);
+            nextY = 0;
             foreach (KeyValuePair<Guid, string> category in categories)
             {
-                Controls.Add(new Label { Text = category.Value, Font = new Font(Font, FontStyle.Bold), Location = new Point(0, y), Size = new Size(Width, RowHeight), Anchor = AnchorStyles.Left | AnchorStyles.Right | AnchorStyles.Top });
-                y += RowHeight;
+                AddHeading(category.Value);
                 foreach (PropAttributeItem item in attributes[category.Key])
-                {
-                    Controls.Add(new Label { Text = item.Name, Location = new Point(8, y + 3), Size = new Size(labelWidth - 8, RowHeight - 3) });
-                    Control editor = item.Type == PropAttributeType.List || item.Type == PropAttributeType.DropDownList ? (Control)ListEditor(item) : TextEditor(item);
-                    editor.Tag = item;
-                    editor.Enabled = !item.Locked;
-                    editor.BackColor = item.BackGroundColor;
-                    editor.Location = new Point(labelWidth, y);
-                    editor.Size = new Size(Math.Max(60, Width - labelWidth - 4), RowHeight);
-                    editor.Anchor = AnchorStyles.Left | AnchorStyles.Right | AnchorStyles.Top;
-                    editor.Enter += delegate { SelectedID = item.ID; };
-                    Controls.Add(editor);
-                    y += RowHeight;
-                }
+                    AddRow(item);
             }
             ResumeLayout();
+        }
+
+        private int LabelWidth
+        {
+            get { return Math.Max(120, Width / 2); }
+        }
+
+        private void AddHeading(string name)
+        {
+            Controls.Add(new Label { Text = name, Font = new Font(Font, FontStyle.Bold), Location = new Point(0, nextY), Size = new Size(Width, RowHeight), Anchor = AnchorStyles.Left | AnchorStyles.Right | AnchorStyles.Top });
+            nextY += RowHeight;
+        }
+
+        /// <summary>A row's label and editor; entering the editor selects the row and raises PropertySelected, and a ButtonEdit row gets its button.</summary>
+        private void AddRow(PropAttributeItem item)
+        {
+            int labelWidth = LabelWidth;
+            Controls.Add(new Label { Text = item.Name, Location = new Point(8, nextY + 3), Size = new Size(labelWidth - 8, RowHeight - 3) });
+            Control editor = item.Type == PropAttributeType.List || item.Type == PropAttributeType.DropDownList ? (Control)ListEditor(item) : TextEditor(item);
+            editor.Tag = item;
+            editor.Enabled = !item.Locked;
+            editor.BackColor = item.BackGroundColor;
+            editor.Location = new Point(labelWidth, nextY);
+            editor.Size = new Size(Math.Max(60, Width - labelWidth - 4), RowHeight);
+            editor.Anchor = AnchorStyles.Left | AnchorStyles.Right | AnchorStyles.Top;
+            editor.Enter += delegate
+            {
+                SelectedID = item.ID;
+                if (PropertySelected != null)
+                    PropertySelected(this, new PropChangeEventArgs(item, item.Value));
+            };
+            if (item.Type == PropAttributeType.ButtonEdit)
+            {
+                Button button = new Button { Text = "...", Dock = DockStyle.Right, Width = RowHeight };
+                button.Click += delegate { if (ButtonClick != null) ButtonClick(this, new PropChangeEventArgs(item, item.Value)); };
+                editor.Controls.Add(button);
+            }
+            Controls.Add(editor);
+            nextY += RowHeight;
         }
 
         private ComboBox ListEditor(PropAttributeItem item)
