@@ -18,10 +18,9 @@ namespace ZALDETIA.ApplicationObject
         public bool RunProcess(string databaseLocation, string rowsUpdaterXmlFilePath, string schemaUpdaterXmlFilePath,
             int startingVersion, int endingVersion, int setNumber, object status, string localization)
         {
-            DataProviderType providerType = DBFactory.GetDataProviderType(databaseLocation);
-            using (DbConnection connection = DBFactory.GetConnection(providerType, DBFactory.GetConnectionString(providerType, databaseLocation, DBFactory.GetPassword(providerType, databaseLocation))))
+            DataProviderType providerType;
+            using (DbConnection connection = DBFactory.OpenConnection(databaseLocation, out providerType))
             {
-                connection.Open();
                 using (DbTransaction transaction = connection.BeginTransaction())
                 {
                     RunUpdates(connection, transaction, providerType, schemaUpdaterXmlFilePath, startingVersion, endingVersion, setNumber);

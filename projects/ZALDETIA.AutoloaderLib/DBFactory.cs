@@ -64,6 +64,15 @@ namespace ZALDETIA.AutoloaderLib
             }
         }
 
+        /// <summary>Opens a local database file by its path, with the provider its extension gives and the password of its key file.</summary>
+        public static DbConnection OpenConnection(string path, out DataProviderType providerType)
+        {
+            providerType = GetDataProviderType(path);
+            DbConnection connection = GetConnection(providerType, GetConnectionString(providerType, path, GetPassword(providerType, path)));
+            connection.Open();
+            return connection;
+        }
+
         public static DbConnection GetConnection(DataProviderType providerType, string connectionString)
         {
             switch (providerType)
@@ -174,7 +183,8 @@ namespace ZALDETIA.AutoloaderLib
 
         public static bool CompactDatabase(DataProviderType providerType, string path, out string message)
         {
-            return CompactDatabase(providerType, path, GetPassword(providerType, path), GetPassword(providerType, path), out message);
+            string password = GetPassword(providerType, path);
+            return CompactDatabase(providerType, path, password, password, out message);
         }
 
         /// <summary>

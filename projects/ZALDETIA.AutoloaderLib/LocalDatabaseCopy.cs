@@ -62,11 +62,10 @@ namespace ZALDETIA.AutoloaderLib
 
         public void CopyData()
         {
-            DataProviderType sourceType = DBFactory.GetDataProviderType(m_sSource), destinationType = DBFactory.GetDataProviderType(m_sDestination);
-            using (DbConnection source = DBFactory.GetConnection(sourceType, DBFactory.GetConnectionString(sourceType, m_sSource, DBFactory.GetPassword(sourceType, m_sSource))))
+            DataProviderType sourceType, destinationType = DBFactory.GetDataProviderType(m_sDestination);
+            using (DbConnection source = DBFactory.OpenConnection(m_sSource, out sourceType))
             using (DbConnection destination = DBFactory.GetConnection(destinationType, DBFactory.GetConnectionString(destinationType, m_sDestination, m_sPassword)))
             {
-                source.Open();
                 destination.Open();
                 foreach (DataRow table in source.GetSchema("Tables").Rows.Cast<DataRow>().Where(r => r["TABLE_TYPE"].ToString() == "TABLE"))
                 {

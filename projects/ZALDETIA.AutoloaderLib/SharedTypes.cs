@@ -459,11 +459,7 @@ namespace ZALDETIA.Autoloader.Shared
 
         public string GetSerialization()
         {
-            using (StringWriter writer = new StringWriter())
-            {
-                new XmlSerializer(typeof(AutoloaderServerSideUpdateRecordList)).Serialize(writer, this);
-                return writer.ToString();
-            }
+            return ZALDETIA.AutoloaderLib.Serialization.Save(this);
         }
     }
 

@@ -9,11 +9,8 @@ namespace ZALDETIA.AutoloaderLib
         /// <summary>Ends the timing of a chunk of the given size: as StopTimer, with the chunk's real size in the transfer rate.</summary>
         public void StopTimer(double kilobytes)
         {
-            float seconds = (int)(System.DateTime.Now - m_dtStart).TotalSeconds;
-            if (seconds == 0)
-                seconds = 1;
             StopTimer();
-            m_fCurrentAvgTransferRate += ((float)kilobytes / seconds - CHUNK_SIZE_KB / seconds) / 2;
+            m_fCurrentAvgTransferRate += ((float)kilobytes / m_fTimeTickInSec - CHUNK_SIZE_KB / m_fTimeTickInSec) / 2;
             CalculateEstTimeLeft(m_fCurrentAvgTransferRate);
         }
 

@@ -18,14 +18,6 @@ namespace ZALDETIA.LocalDataAccess
     /// </summary>
     public static class clsDataAccessStatic
     {
-        private static DbConnection OpenConnection(string databasePath, out DataProviderType providerType)
-        {
-            providerType = AutoloaderDBFactory.GetDataProviderType(databasePath);
-            DbConnection connection = AutoloaderDBFactory.GetConnection(providerType, AutoloaderDBFactory.GetConnectionString(providerType, databasePath, AutoloaderDBFactory.GetPassword(providerType, databasePath)));
-            connection.Open();
-            return connection;
-        }
-
         /// <summary>
         /// The schema sets that DBSchemaUpdater.xml lists, each with the database's own version of
         /// it (-1: none); null when the XML file isn't there.
@@ -42,7 +34,7 @@ namespace ZALDETIA.LocalDataAccess
         public static void AddBraberenDatabaseVersionEntry(string databasePath, VersionsSet version)
         {
             DataProviderType providerType;
-            using (DbConnection connection = OpenConnection(databasePath, out providerType))
+            using (DbConnection connection = AutoloaderDBFactory.OpenConnection(databasePath, out providerType))
             {
                 DbCommand command = AutoloaderDBFactory.GetCommand(providerType, "INSERT INTO DatabaseVersion (CurrentVersion, SetNumber) VALUES (@CurrentVersion, @SetNumber)", connection);
                 command.Parameters.Add(AutoloaderDBFactory.GetParameter(providerType, "@CurrentVersion", version.HighestCurrentVersion + 1));
@@ -55,7 +47,7 @@ namespace ZALDETIA.LocalDataAccess
         public static bool MDBHasVersionRecord(string databasePath, ConfiguratorTypes configuratorType, int pkVersion)
         {
             DataProviderType providerType;
-            using (DbConnection connection = OpenConnection(databasePath, out providerType))
+            using (DbConnection connection = AutoloaderDBFactory.OpenConnection(databasePath, out providerType))
             {
                 DbCommand command = AutoloaderDBFactory.GetCommand(providerType, "SELECT COUNT(*) FROM Versions INNER JOIN Configurators ON Configurators.ConfiguratorID = Versions.ConfiguratorID WHERE Versions.PKVersion = @PKVersion AND Configurators.ConfiguratorType = @ConfiguratorType", connection);
                 command.Parameters.Add(AutoloaderDBFactory.GetParameter(providerType, "@PKVersion", pkVersion));
@@ -69,7 +61,7 @@ namespace ZALDETIA.LocalDataAccess
         {
             PKVendorList vendors = new PKVendorList();
             DataProviderType providerType;
-            using (DbConnection connection = OpenConnection(databasePath, out providerType))
+            using (DbConnection connection = AutoloaderDBFactory.OpenConnection(databasePath, out providerType))
             using (DbDataReader reader = AutoloaderDBFactory.GetCommand(providerType, "SELECT ID, BackendName, VendorStatus, DatabaseName FROM PKVendors WHERE VendorStatus = 1", connection).ExecuteReader())
             {
                 while (reader.Read())
@@ -89,7 +81,7 @@ namespace ZALDETIA.LocalDataAccess
         {
             List<string> paths = new List<string>();
             DataProviderType providerType;
-            using (DbConnection connection = OpenConnection(databasePath, out providerType))
+            using (DbConnection connection = AutoloaderDBFactory.OpenConnection(databasePath, out providerType))
             using (DbDataReader reader = AutoloaderDBFactory.GetCommand(providerType, "SELECT DBPath FROM SQLToAccessDatabaseInfo", connection).ExecuteReader())
             {
                 while (reader.Read())
@@ -108,12 +100,12 @@ namespace ZALDETIA.LocalDataAccess
             {
                 DataTable rows = new DataTable();
                 DataProviderType sourceType;
-                using (DbConnection source = OpenConnection(sourceDatabasePath, out sourceType))
+                using (DbConnection source = AutoloaderDBFactory.OpenConnection(sourceDatabasePath, out sourceType))
                 using (DbDataReader reader = AutoloaderDBFactory.GetCommand(sourceType, "SELECT * FROM [" + tableName + "]", source).ExecuteReader())
                     rows.Load(reader);
 
                 DataProviderType destinationType;
-                using (DbConnection destination = OpenConnection(destinationDatabasePath, out destinationType))
+                using (DbConnection destination = AutoloaderDBFactory.OpenConnection(destinationDatabasePath, out destinationType))
                 using (DbTransaction transaction = destination.BeginTransaction())
                 {
                     DbCommand delete = AutoloaderDBFactory.GetCommand(destinationType, "DELETE FROM [" + tableName + "]", destination);
@@ -152,7 +144,7 @@ namespace ZALDETIA.LocalDataAccess
             globalChanges = string.Empty;
             preferences = string.Empty;
             DataProviderType providerType;
-            using (DbConnection connection = OpenConnection(databasePath, out providerType))
+            using (DbConnection connection = AutoloaderDBFactory.OpenConnection(databasePath, out providerType))
             {
                 DbCommand command = AutoloaderDBFactory.GetCommand(providerType, "SELECT GlobalChanges, Preferences FROM Configurators WHERE ConfiguratorID = @ConfiguratorID", connection);
                 command.Parameters.Add(AutoloaderDBFactory.GetParameter(providerType, "@ConfiguratorID", configuratorID.ToString()));
