@@ -31,17 +31,7 @@ namespace ZALDETIA.ApplicationConfiguration
             ResourceSchedulingConfiguration = new ResourceSchedulingConfiguration();
             QuoteNoteConfigs = new QuoteNoteConfigList(6);
 
-            string sFolder = Path.GetDirectoryName(typeof(clsApplicationConfiguration).Assembly.Location);
-            string sFile = Path.Combine(sFolder, ConfigFileName);
-            if (File.Exists(sFile))
-            {
-                LoadXml(new Encryption().Decrypt(sFile));
-            }
-            sFile = Path.Combine(sFolder, IPConfigFileName);
-            if (File.Exists(sFile))
-            {
-                LoadXml(File.ReadAllText(sFile));
-            }
+            LoadFolder(AssemblyFolder);
         }
 
         /// <summary>
@@ -52,16 +42,25 @@ namespace ZALDETIA.ApplicationConfiguration
         {
             if (ConfigFolder != null)
             {
-                string sFile = Path.Combine(ConfigFolder, ConfigFileName);
-                if (File.Exists(sFile))
-                {
-                    LoadXml(new Encryption().Decrypt(sFile));
-                }
-                sFile = Path.Combine(ConfigFolder, IPConfigFileName);
-                if (File.Exists(sFile))
-                {
-                    LoadXml(File.ReadAllText(sFile));
-                }
+                LoadFolder(ConfigFolder);
+            }
+        }
+
+        /// <summary>The folder of this assembly, where the client's configuration files are.</summary>
+        private static readonly string AssemblyFolder = Path.GetDirectoryName(typeof(clsApplicationConfiguration).Assembly.Location);
+
+        /// <summary>Reads the folder's encrypted configuration, then its plain IP configuration over it.</summary>
+        private void LoadFolder(string sFolder)
+        {
+            string sFile = Path.Combine(sFolder, ConfigFileName);
+            if (File.Exists(sFile))
+            {
+                LoadXml(new Encryption().Decrypt(sFile));
+            }
+            sFile = Path.Combine(sFolder, IPConfigFileName);
+            if (File.Exists(sFile))
+            {
+                LoadXml(File.ReadAllText(sFile));
             }
         }
 
@@ -80,7 +79,7 @@ namespace ZALDETIA.ApplicationConfiguration
             {
                 if (m_oApplicationIconActual == null && !string.IsNullOrEmpty(ApplicationIcon))
                 {
-                    string sFile = Path.Combine(Path.GetDirectoryName(typeof(clsApplicationConfiguration).Assembly.Location), ApplicationIcon);
+                    string sFile = Path.Combine(AssemblyFolder, ApplicationIcon);
                     if (File.Exists(sFile))
                     {
                         m_oApplicationIconActual = new System.Drawing.Icon(sFile);
@@ -144,7 +143,7 @@ namespace ZALDETIA.ApplicationConfiguration
             get
             {
                 string sFolder = UseSharedAppFolderForTerminalServices && TormeVex.TerminalServer.TerminalServer.IsTerminalSession()
-                    ? TerminalServerDatabaseDirectory : Path.GetDirectoryName(typeof(clsApplicationConfiguration).Assembly.Location);
+                    ? TerminalServerDatabaseDirectory : AssemblyFolder;
                 string sFile = Path.Combine(sFolder, "Braberen.sdf");
                 return File.Exists(sFile) ? sFile : Path.Combine(sFolder, "Braberen.mdb");
             }
@@ -284,12 +283,14 @@ namespace ZALDETIA.ApplicationConfiguration
 
         /// <summary>
         /// Matching is exact; unknown names are ignored. A flag whose text is not True or False
-        /// reads as false.
+        /// reads as false; a number that does not parse leaves its setting as it was.
         /// </summary>
         private void ProcessStandardConfigurationSetting(string Name, string sValue)
         {
             bool bValue;
             bool.TryParse(sValue, out bValue);
+            int iValue;
+            bool bIsInt = int.TryParse(sValue, out iValue);
             switch (Name)
             {
                 case "ApplicationName": ApplicationName = sValue; break;
@@ -317,25 +318,13 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "EnableRetentionAndHeldItems": EnableRetentionAndHeldItems = bValue; break;
                 case "ServiceShowProductCode": ServiceShowProductCode = bValue; break;
                 case "ResourceSchedulingReturnsAvailable": ResourceSchedulingReturnsAvailable = bValue; break;
-                case "ResourceSchedulingDescriptionToolTipLength":
-                    int iValue;
-                    if (int.TryParse(sValue, out iValue))
-                    {
-                        ResourceSchedulingDescriptionToolTipLength = iValue;
-                    }
-                    break;
+                case "ResourceSchedulingDescriptionToolTipLength": if (bIsInt) ResourceSchedulingDescriptionToolTipLength = iValue; break;
                 case "UpdateShipDatesOnAppointmentConfirm": UpdateShipDatesOnAppointmentConfirm = bValue; break;
                 case "UseWorkCalendar": UseWorkCalendar = bValue; break;
                 case "EnableWFQ": EnableWFQ = bValue; break;
                 case "DisplayWarningsOnPKUpdate": DisplayWarningsOnPKUpdate = bValue; break;
                 case "UseProductGroupDates": UseProductGroupDates = bValue; break;
-                case "ShipDateRestrictionMaxShipDateFromTodayDays":
-                    int iMaxShipDays;
-                    if (int.TryParse(sValue, out iMaxShipDays))
-                    {
-                        ShipDateRestrictionMaxShipDateFromTodayDays = iMaxShipDays;
-                    }
-                    break;
+                case "ShipDateRestrictionMaxShipDateFromTodayDays": if (bIsInt) ShipDateRestrictionMaxShipDateFromTodayDays = iValue; break;
                 case "TerminalServerDatabaseDirectory": TerminalServerDatabaseDirectory = sValue; break;
                 case "UseSharedAppFolderForTerminalServices": UseSharedAppFolderForTerminalServices = bValue; break;
                 case "SharedDatabasesForTerminalServices":
@@ -345,19 +334,13 @@ namespace ZALDETIA.ApplicationConfiguration
                         SharedDatabasesForTerminalServices = eShared;
                     }
                     break;
-                case "TerminalServicesSharedPKDatabaseMinimumPKVersion":
-                    int iMinimumPKVersion;
-                    if (int.TryParse(sValue, out iMinimumPKVersion))
-                    {
-                        TerminalServicesSharedPKDatabaseMinimumPKVersion = iMinimumPKVersion;
-                    }
-                    break;
+                case "TerminalServicesSharedPKDatabaseMinimumPKVersion": if (bIsInt) TerminalServicesSharedPKDatabaseMinimumPKVersion = iValue; break;
                 case "LocalUserDatabase": LocalUserDatabase = sValue; break;
                 case "EnableConfiguratorPreferencesHashcodeLogging": EnableConfiguratorPreferencesHashcodeLogging = bValue; break;
-                case "PKCacheWindowLimit": if (int.TryParse(sValue, out int iWindowLimit)) PKCacheWindowLimit = iWindowLimit; break;
-                case "PKCacheGrilleAppLimit": if (int.TryParse(sValue, out int iGrilleAppLimit)) PKCacheGrilleAppLimit = iGrilleAppLimit; break;
-                case "PKCacheGrillePatternLimit": if (int.TryParse(sValue, out int iGrillePatternLimit)) PKCacheGrillePatternLimit = iGrillePatternLimit; break;
-                case "PKCachePKLibraryLimit": if (int.TryParse(sValue, out int iPKLibraryLimit)) PKCachePKLibraryLimit = iPKLibraryLimit; break;
+                case "PKCacheWindowLimit": if (bIsInt) PKCacheWindowLimit = iValue; break;
+                case "PKCacheGrilleAppLimit": if (bIsInt) PKCacheGrilleAppLimit = iValue; break;
+                case "PKCacheGrillePatternLimit": if (bIsInt) PKCacheGrillePatternLimit = iValue; break;
+                case "PKCachePKLibraryLimit": if (bIsInt) PKCachePKLibraryLimit = iValue; break;
                 case "ProjectLevelDataForOpportunities": ProjectLevelDataForOpportunities = bValue; break;
                 case "ShowPromotionalCustomerPricing": ShowPromotionalCustomerPricing = bValue; break;
                 case "ShowCustomerListPriceOnLineItemMaster": ShowCustomerListPriceOnLineItemMaster = bValue; break;
@@ -366,13 +349,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "ShowBrandsIcon": ShowBrandsIcon = bValue; break;
                 case "ShowPublishVersion": ShowPublishVersion = bValue; break;
                 case "SaveLineItemImage": SaveLineItemImage = bValue; break;
-                case "ShowToolTipCaptionInMilliSeconds":
-                    int iToolTipMilliSeconds;
-                    if (int.TryParse(sValue, out iToolTipMilliSeconds))
-                    {
-                        ShowToolTipCaptionInMilliSeconds = iToolTipMilliSeconds;
-                    }
-                    break;
+                case "ShowToolTipCaptionInMilliSeconds": if (bIsInt) ShowToolTipCaptionInMilliSeconds = iValue; break;
                 case "InstallationLinesEnabled": InstallationLinesEnabled = bValue; break;
                 case "AllowNegativeLIQuantity": AllowNegativeLIQuantity = bValue; break;
                 case "WPFCustomLineItemControlAssembly": WPFCustomLineItemControlAssembly = sValue; break;
@@ -383,13 +360,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "AllowTextExportForReports": AllowTextExportForReports = bValue; break;
                 case "AllowTiffExportForReports": AllowTiffExportForReports = bValue; break;
                 case "UseEmailQueueForReports": UseEmailQueueForReports = bValue; break;
-                case "ActiveReportsTimeout":
-                    int iTimeout;
-                    if (int.TryParse(sValue, out iTimeout))
-                    {
-                        ActiveReportsTimeout = iTimeout;
-                    }
-                    break;
+                case "ActiveReportsTimeout": if (bIsInt) ActiveReportsTimeout = iValue; break;
                 case "DisplaySpecialReportButtons": DisplaySpecialReportButtons = bValue; break;
                 case "SystemNameRetailQuoteSingularCaps": SystemNameRetailQuoteSingularCaps = sValue; break;
                 case "SystemNameContactSingular": SystemNameContactSingular = sValue; break;
@@ -399,20 +370,8 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "ReportingExternalAppLaunch1Parameter1": ReportingExternalAppLaunch1Parameter1 = sValue; break;
                 case "ReportingExternalAppLaunch1Parameter2": ReportingExternalAppLaunch1Parameter2 = sValue; break;
                 case "ProgrammingPointAssembly": ProgrammingPointAssembly = sValue; break;
-                case "TouchQuoteSignatureWidth":
-                    int iSignatureWidth;
-                    if (int.TryParse(sValue, out iSignatureWidth))
-                    {
-                        TouchQuoteSignatureWidth = iSignatureWidth;
-                    }
-                    break;
-                case "TouchQuoteSignatureHeight":
-                    int iSignatureHeight;
-                    if (int.TryParse(sValue, out iSignatureHeight))
-                    {
-                        TouchQuoteSignatureHeight = iSignatureHeight;
-                    }
-                    break;
+                case "TouchQuoteSignatureWidth": if (bIsInt) TouchQuoteSignatureWidth = iValue; break;
+                case "TouchQuoteSignatureHeight": if (bIsInt) TouchQuoteSignatureHeight = iValue; break;
             }
         }
     }
