@@ -114,7 +114,7 @@ namespace FENMERO.UnitConfigurationDataAccess
             {
                 // Lower-casing affects only the folder path built from this value. If the location
                 // has no backslash, the whole value is used as the directory.
-                string sSelectedDbLocation = _configuration.DatabaseLocation.ToLower();
+                string sSelectedDbLocation = _configuration.DatabaseLocation.ToLower().Replace(Path.DirectorySeparatorChar, '\\');
                 // Example: "c:\data\db.mdb" becomes "c:\data\Save\UnitConfigurations\".
                 sDir = (sSelectedDbLocation.Contains("\\") ? sSelectedDbLocation.Substring(0, sSelectedDbLocation.LastIndexOf("\\")) : sSelectedDbLocation) + "\\Save\\";
                 sDir += sUnitConfigDirectory + "\\";

@@ -24,7 +24,7 @@ namespace FENMERO.UnitConfigurationDataAccess.Tests
             string dir = Path.Combine(_root, "Save", "UnitConfigurations");
             Directory.CreateDirectory(dir);
             File.WriteAllBytes(Path.Combine(dir, master.LineItemMasterID.ToString()), Zip.ZipData(xml));
-            return new LocalUnitConfigurationDataAccess(new LocalUnitConfigurationDataAccessConfiguration(_root, false));
+            return new LocalUnitConfigurationDataAccess(new LocalUnitConfigurationDataAccessConfiguration(Path.Combine(_root, "Braberen.sdf"), false));
         }
 
         private static clsLineItemMaster MasterWithLines(params clsLineItem[] lines)
@@ -78,7 +78,7 @@ namespace FENMERO.UnitConfigurationDataAccess.Tests
         [Fact]
         public void MissingFolder_GivesNoConfiguration()
         {
-            var data = new LocalUnitConfigurationDataAccess(new LocalUnitConfigurationDataAccessConfiguration(_root, false));
+            var data = new LocalUnitConfigurationDataAccess(new LocalUnitConfigurationDataAccessConfiguration(Path.Combine(_root, "Braberen.sdf"), false));
 
             Assert.Equal(string.Empty, data.UnitConfiguration(new clsLineItemMaster()));
             Assert.Null(data.UnitConfigurationNative(new clsLineItemMaster(), true, out bool needFix));
