@@ -56,9 +56,9 @@ namespace ZALDETIA.RemoteServicesManager
 				string sXML = null;
 				TormeVex.Security.Encryption oEncrypt = new TormeVex.Security.Encryption();
 				sTmpAppPath = typeof(RemoteServicesClient).Assembly.Location;
-				// Keeps the folder part of the assembly path without its trailing separator, e.g.
+				// Keeps the folder part of the assembly path without its trailing backslash, e.g.
 				// C:\App\Tools.dll becomes C:\App.
-				sTmpAppPath = sTmpAppPath.Substring(0, sTmpAppPath.LastIndexOf(Path.DirectorySeparatorChar));
+				sTmpAppPath = Path.GetDirectoryName(sTmpAppPath);
 				sAppPath = sTmpAppPath;
 
 

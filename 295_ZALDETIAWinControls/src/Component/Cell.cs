@@ -316,10 +316,6 @@ namespace ZALDETIA.WinControls.Component
 		{
 			base.OnDragDrop (e);
 
-			string masterid = String.Empty;
-			if(e.Data.GetData(typeof(string)) != null)
-				masterid = (string)e.Data.GetData(typeof(string));
-
 			Point clientLocation = new Point();
 			clientLocation.X = (TopLevelControl.Bounds.Width-TopLevelControl.ClientRectangle.Width)/2
 					   + TopLevelControl.Bounds.X;
