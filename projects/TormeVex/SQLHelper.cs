@@ -57,7 +57,7 @@ namespace TormeVex
             List<string> words = new List<string>();
             foreach (string word in (SearchText ?? string.Empty).Split((char[])null, StringSplitOptions.RemoveEmptyEntries))
             {
-                string term = word.Replace("\"", string.Empty).Replace("*", string.Empty).Replace("'", "''");
+                string term = MakeSQLStatementSafeQuotesAllowed(word.Replace("\"", string.Empty).Replace("*", string.Empty));
                 if (term.Length > 0)
                 {
                     words.Add("\"" + term + "*\"");

@@ -103,7 +103,7 @@ namespace TormeVex.Quotation
             return doc.OuterXml;
         }
 
-        private XmlElement Write(XmlDocument doc)
+        internal XmlElement Write(XmlDocument doc)
         {
             XmlElement master = doc.CreateElement("LineItemMaster");
             master.SetAttribute("ID", LineItemMasterID.ToString());
@@ -167,7 +167,7 @@ namespace TormeVex.Quotation
             Read(doc.DocumentElement);
         }
 
-        private void Read(XmlElement master)
+        internal void Read(XmlElement master)
         {
             LineItemMasterID = new Guid(master.GetAttribute("ID"));
             LineItemMasterName = master.GetAttribute("Name");

@@ -121,9 +121,7 @@ namespace TormeVex.Quotation
             quote.SetAttribute("ProjectName", ProjectName);
             foreach (clsLineItemMaster master in LineItemMasters)
             {
-                XmlDocument line = new XmlDocument();
-                line.LoadXml(master.GetSerialization());
-                quote.AppendChild(doc.ImportNode(line.DocumentElement, true));
+                quote.AppendChild(master.Write(doc));
             }
             foreach (QuoteAttachmentBase attachment in QuoteAttachments)
             {
@@ -151,7 +149,7 @@ namespace TormeVex.Quotation
                 if (child.Name == "LineItemMaster")
                 {
                     clsLineItemMaster master = new clsLineItemMaster();
-                    master.LoadSerialization(child.OuterXml);
+                    master.Read(child);
                     LineItemMasters.Add(master);
                 }
                 else if (child.Name == "Attachment")
