@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.Linq;
 
@@ -41,41 +42,17 @@ namespace WeltaRia
 
         public void EvictLeastRecentlyUsedWindows()
         {
-            foreach (WindowCacheInfo oInfo in Evict(AllCachedWindows, WindowLimit))
-            {
-                PKCachedData oBrand;
-                WindowCacheInfo oCached;
-                if (BrandCache.TryGetValue(oInfo.BrandID, out oBrand) && oBrand.WindowCacheClass.TryGetValue(oInfo.ID, out oCached) && oCached == oInfo)
-                {
-                    oBrand.WindowCacheClass.Remove(oInfo.ID);
-                }
-            }
+            EvictFromBrands(AllCachedWindows, WindowLimit, oBrand => oBrand.WindowCacheClass);
         }
 
         public void EvictLeastRecentlyUsedGrilleApps()
         {
-            foreach (GrilleAppCacheInfo oInfo in Evict(AllCachedGrilleApps, GrilleAppLimit))
-            {
-                PKCachedData oBrand;
-                GrilleAppCacheInfo oCached;
-                if (BrandCache.TryGetValue(oInfo.BrandID, out oBrand) && oBrand.GrilleAppCacheClass.TryGetValue(oInfo.ID, out oCached) && oCached == oInfo)
-                {
-                    oBrand.GrilleAppCacheClass.Remove(oInfo.ID);
-                }
-            }
+            EvictFromBrands(AllCachedGrilleApps, GrilleAppLimit, oBrand => oBrand.GrilleAppCacheClass);
         }
 
         public void EvictLeastRecentlyUsedGrillePatterns()
         {
-            foreach (GrillePatternCacheInfo oInfo in Evict(AllCachedGrillePatterns, GrillePatternLimit))
-            {
-                PKCachedData oBrand;
-                GrillePatternCacheInfo oCached;
-                if (BrandCache.TryGetValue(oInfo.BrandID, out oBrand) && oBrand.GrillePatternCacheClass.TryGetValue(oInfo.ID, out oCached) && oCached == oInfo)
-                {
-                    oBrand.GrillePatternCacheClass.Remove(oInfo.ID);
-                }
-            }
+            EvictFromBrands(AllCachedGrillePatterns, GrillePatternLimit, oBrand => oBrand.GrillePatternCacheClass);
         }
 
         public void EvictLeastRecentlyUsedPKLibraries()
@@ -96,38 +73,17 @@ namespace WeltaRia
         /// <summary>Gives each brand's cache an entry, still without assembly, for each window kept.</summary>
         public void CreateWindowsForPreLoad()
         {
-            foreach (WindowCacheInfo oInfo in AllCachedWindows)
-            {
-                PKCachedData oBrand;
-                if (BrandCache.TryGetValue(oInfo.BrandID, out oBrand) && !oBrand.WindowCacheClass.ContainsKey(oInfo.ID))
-                {
-                    oBrand.WindowCacheClass.Add(oInfo.ID, oInfo);
-                }
-            }
+            PreLoad(AllCachedWindows, oBrand => oBrand.WindowCacheClass);
         }
 
         public void CreateGrilleAppsForPreLoad()
         {
-            foreach (GrilleAppCacheInfo oInfo in AllCachedGrilleApps)
-            {
-                PKCachedData oBrand;
-                if (BrandCache.TryGetValue(oInfo.BrandID, out oBrand) && !oBrand.GrilleAppCacheClass.ContainsKey(oInfo.ID))
-                {
-                    oBrand.GrilleAppCacheClass.Add(oInfo.ID, oInfo);
-                }
-            }
+            PreLoad(AllCachedGrilleApps, oBrand => oBrand.GrilleAppCacheClass);
         }
 
         public void CreateGrillePatternsForPreLoad()
         {
-            foreach (GrillePatternCacheInfo oInfo in AllCachedGrillePatterns)
-            {
-                PKCachedData oBrand;
-                if (BrandCache.TryGetValue(oInfo.BrandID, out oBrand) && !oBrand.GrillePatternCacheClass.ContainsKey(oInfo.ID))
-                {
-                    oBrand.GrillePatternCacheClass.Add(oInfo.ID, oInfo);
-                }
-            }
+            PreLoad(AllCachedGrillePatterns, oBrand => oBrand.GrillePatternCacheClass);
         }
 
         public void CreatePKLibrariesForPreLoad()
@@ -145,6 +101,33 @@ namespace WeltaRia
                     {
                         oBrand.PKLibraryCacheClass[oInfo.ID].Add(oInfo.ClassName, oInfo);
                     }
+                }
+            }
+        }
+
+        /// <summary>Evicts from the list beyond its limit, and takes each evicted entry out of its brand's cache where it is still the one cached.</summary>
+        private void EvictFromBrands<T>(List<T> lstAll, int Limit, Func<PKCachedData, Dictionary<int, T>> BrandClasses) where T : CachedObjectMRU
+        {
+            foreach (T oInfo in Evict(lstAll, Limit))
+            {
+                PKCachedData oBrand;
+                T oCached;
+                if (BrandCache.TryGetValue(oInfo.BrandID, out oBrand) && BrandClasses(oBrand).TryGetValue(oInfo.ID, out oCached) && oCached == oInfo)
+                {
+                    BrandClasses(oBrand).Remove(oInfo.ID);
+                }
+            }
+        }
+
+        /// <summary>Gives each brand's cache the entries of the list it lacks.</summary>
+        private void PreLoad<T>(List<T> lstAll, Func<PKCachedData, Dictionary<int, T>> BrandClasses) where T : CachedObjectMRU
+        {
+            foreach (T oInfo in lstAll)
+            {
+                PKCachedData oBrand;
+                if (BrandCache.TryGetValue(oInfo.BrandID, out oBrand) && !BrandClasses(oBrand).ContainsKey(oInfo.ID))
+                {
+                    BrandClasses(oBrand).Add(oInfo.ID, oInfo);
                 }
             }
         }
