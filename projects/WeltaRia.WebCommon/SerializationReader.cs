@@ -66,16 +66,7 @@ namespace WeltaRia.WebCommon
                 return null;
             List<T> values = new List<T>(count);
             for (int i = 0; i < count; i++)
-            {
-                object item;
-                if (typeof(T) == typeof(int))
-                    item = ReadInt32();
-                else if (typeof(T) == typeof(Guid))
-                    item = ReadGuid();
-                else
-                    item = ReadString();
-                values.Add((T)item);
-            }
+                values.Add((T)ReadItem(typeof(T)));
             return values;
         }
 

@@ -80,15 +80,7 @@ namespace WeltaRia.WebCommon
             }
             Write(values.Count);
             foreach (T value in values)
-            {
-                object item = value;
-                if (item is int)
-                    Write((int)item);
-                else if (item is Guid)
-                    Write((Guid)item);
-                else
-                    Write((string)item);
-            }
+                WriteItem(value, typeof(T));
         }
 
         /// <summary>
