@@ -70,6 +70,53 @@ public class ChartTests
         }
     }
 
+    [Theory]
+    [InlineData(ChartTypes.VerticalBar)]
+    [InlineData(ChartTypes.HorizontalBar)]
+    public void BarChart_DrawsEveryGroupWholeInsideThePlotCentredOnItsCategoryLabel(ChartTypes type)
+    {
+        ValdezoChart chart = Chart(type);
+        bool vertical = type == ChartTypes.VerticalBar;
+        List<float> labels;
+        using (Bitmap bmp = Draw(chart)) labels = LabelCentres(bmp, chart.ChartControl.Plot.ViewportBound, vertical);
+        Dictionary<Point, RectangleF> bars = Regions(chart);
+        RectangleF plot = chart.ChartControl.Plot.ViewportBound;
+        plot.Inflate(1, 1);
+
+        Assert.Equal(4, labels.Count);
+        if (!vertical) labels.Reverse();   // the first category is at the bottom
+        for (int category = 0; category < 4; category++)
+        {
+            RectangleF group = RectangleF.Union(bars[new Point(category, 0)], bars[new Point(category, 1)]);
+            Assert.True(plot.Contains(group), "category " + category + " at " + group + " outside " + plot);
+            float centre = vertical ? group.X + group.Width / 2 : group.Y + group.Height / 2;
+            Assert.InRange(centre - labels[category], -2f, 2f);
+        }
+    }
+
+    /// <summary>
+    /// The centres of the labels drawn beside the category axis: dark pixels in the band just
+    /// past the tick marks, below the plot (vertical bars) or left of it (horizontal bars).
+    /// </summary>
+    static List<float> LabelCentres(Bitmap bmp, Rectangle plot, bool below)
+    {
+        List<float> centres = new List<float>();
+        int first = -1, last = -10;
+        for (int i = 0; i <= (below ? bmp.Width : bmp.Height); i++)
+        {
+            bool dark = false;
+            for (int k = 6; k < 30 && i < (below ? bmp.Width : bmp.Height); k++)
+            {
+                Color c = below ? bmp.GetPixel(i, plot.Bottom + k) : bmp.GetPixel(plot.Left - k, i);
+                dark |= c.R < 100 && c.G < 100 && c.B < 100;
+            }
+            if (dark && i - last > 4) first = i;
+            if (dark) last = i;
+            else if (i - last == 5 && last - first >= 3) centres.Add((first + last) / 2f);
+        }
+        return centres;
+    }
+
     [Fact]
     public void StackedVerticalBars_SitEachOnTheOneBelowAtTheSamePlace()
     {

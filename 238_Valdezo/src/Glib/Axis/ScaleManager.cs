@@ -182,7 +182,9 @@ namespace Valdezo.Glib.Axis
 						else
 							min = min * 1.1f;
 					}
-					max = max * 1.1f;
+					// An index axis without fitBorder shifts each index up by one (Axis.MapValue), so it
+					// needs a whole unit past the last index too: categories 0..3 sit at 1..4 on 0..5.
+					max = labelType == AxisLabelTypes.NumericLabel ? max + 2 : max * 1.1f;
 
 				}
 				
