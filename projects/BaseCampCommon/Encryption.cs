@@ -1,49 +1,30 @@
+using System;
 using System.IO;
-using System.Security.Cryptography;
-using System.Text;
 
 namespace BaseCampCommon
 {
     /// <summary>
-    /// The encryption of Base Camp's .enc files: the same Rijndael format (the 16 character key is both key
-    /// and IV) as ZALDETIA.AutoloaderLib.Encryption, held in memory instead of in a file.
+    /// The encryption of Base Camp's .enc files: TormeVex.Security's Rijndael format (the 16
+    /// character key is both key and IV), the format of ZALDETIA.AutoloaderLib.Encryption.
     /// </summary>
     public class Encryption
     {
-        private string Key;
+        private readonly TormeVex.Security.Encryption Format;
 
         public Encryption()
-            : this("YOUR-16CHAR-KEY!")
         {
+            Format = new TormeVex.Security.Encryption();
         }
 
         public Encryption(string sixteenCharKey)
         {
-            Key = sixteenCharKey;
+            Format = new TormeVex.Security.Encryption(sixteenCharKey);
         }
 
+        /// <summary>The text encrypted, as the bytes of an .enc file.</summary>
         public byte[] Encrypt(string stringToEncrypt)
         {
-            MemoryStream fout = new MemoryStream();
-            RijndaelManaged rdel = new RijndaelManaged();
-            byte[] b = Encoding.ASCII.GetBytes(Key);
-            CryptoStream encstream = new CryptoStream(fout, rdel.CreateEncryptor(b, b), CryptoStreamMode.Write);
-            StreamWriter swEncrypted = new StreamWriter(encstream);
-            swEncrypted.Write(stringToEncrypt);
-            swEncrypted.Flush();
-            swEncrypted.Close();
-            return fout.ToArray();
-        }
-
-        public string Decrypt(byte[] bytesToDecrypt)
-        {
-            RijndaelManaged rdel = new RijndaelManaged();
-            byte[] b = Encoding.ASCII.GetBytes(Key);
-            CryptoStream decstream = new CryptoStream(new MemoryStream(bytesToDecrypt), rdel.CreateDecryptor(b, b), CryptoStreamMode.Read);
-            StreamReader srDecrypted = new StreamReader(decstream);
-            string strDecrypted = srDecrypted.ReadToEnd();
-            srDecrypted.Close();
-            return strDecrypted;
+            return Convert.FromBase64String(Format.Encrypt(stringToEncrypt));
         }
 
         /// <summary>Reads an encrypted XML file; null when the file is missing.</summary>
@@ -51,13 +32,13 @@ namespace BaseCampCommon
         {
             if (!File.Exists(FilePath)) return null;
             System.Xml.XmlDocument oDoc = new System.Xml.XmlDocument();
-            oDoc.LoadXml(new Encryption().Decrypt(File.ReadAllBytes(FilePath)));
+            oDoc.LoadXml(new Encryption().Format.Decrypt(FilePath));
             return oDoc.DocumentElement;
         }
 
         internal static void WriteXml(string FilePath, string Xml)
         {
-            File.WriteAllBytes(FilePath, new Encryption().Encrypt(Xml));
+            new Encryption().Format.Encrypt(Xml, FilePath);
         }
     }
 }
