@@ -1,4 +1,4 @@
-// The piece of BaseChart that holds its constructor and the real-3D mouse rotation.
+// The piece of BaseChart that holds its constructor, the data copy of several charts and the real-3D mouse rotation.
 using System;
 using System.Collections;
 using System.ComponentModel;
@@ -28,6 +28,30 @@ namespace Valdezo.Charts
 			this.toolTipObjects = new ArrayList();
 			InitializeToolTip();
 			EndInit();
+		}
+
+		/// <summary>
+		/// The data as points[column, row], each value a float, for the charts that read their data
+		/// that way; its rows are the chart's categories.
+		/// </summary>
+		protected float[,] DataPoints(Valdezo.Data.DataSet.IValdezoData data)
+		{
+			float[,] points = new float[data.GetColumnCount(), data.GetRowCount()];
+			for (int i = 0; i < points.GetLength(0); i++)
+				for (int j = 0; j < points.GetLength(1); j++)
+					points[i, j] = (float)data.GetValue(i, j);
+			this.CategoryCount = points.GetLength(1);
+			return points;
+		}
+
+		/// <summary>The total of each category (row) of points[column, row].</summary>
+		protected static float[] CategoryTotals(float[,] points)
+		{
+			float[] totals = new float[points.GetLength(1)];
+			for (int i = 0; i < points.GetLength(0); i++)
+				for (int j = 0; j < totals.Length; j++)
+					totals[j] += points[i, j];
+			return totals;
 		}
 
 		/// <summary>Prepares the X, Y and Z axes for the real 3D plot.</summary>

@@ -1,9 +1,4 @@
 // The piece of AreaChart that reads its data.
-using System;
-using System.Collections;
-using System.ComponentModel;
-using System.Drawing;
-using System.Drawing.Drawing2D;
 using Valdezo.Data.DataSet;
 
 namespace Valdezo.Charts.Area
@@ -16,19 +11,10 @@ namespace Valdezo.Charts.Area
 		/// </summary>
 		protected override void MapData(IValdezoData data)
 		{
-			int cols = data.GetColumnCount();
-			int rows = data.GetRowCount();
-			this.Properties.NumSeries = cols;
-			datapoint = new float[cols, rows];
-			maxpoint = new float[rows];
-			for (int i = 0; i < cols; i++)
-				for (int j = 0; j < rows; j++)
-				{
-					datapoint[i, j] = (float)data.GetValue(i, j);
-					maxpoint[j] += datapoint[i, j];
-				}
-			this.SeriesCount = cols;
-			this.CategoryCount = rows;
+			this.Properties.NumSeries = data.GetColumnCount();
+			datapoint = DataPoints(data);
+			maxpoint = CategoryTotals(datapoint);
+			this.SeriesCount = datapoint.GetLength(0);
 		}
 	}
 }

@@ -1,9 +1,4 @@
 // The piece of LineChart that reads its data.
-using System;
-using System.Collections;
-using System.ComponentModel;
-using System.Drawing;
-using System.Drawing.Drawing2D;
 using Valdezo.Data.DataSet;
 
 namespace Valdezo.Charts.Line
@@ -16,20 +11,11 @@ namespace Valdezo.Charts.Line
 		/// </summary>
 		protected override void MapData(IValdezoData data)
 		{
-			int cols = data.GetColumnCount();
-			int rows = data.GetRowCount();
-			this.Properties.NumSeries = cols;
-			datapoint = new float[cols, rows];
-			maxpoint = new float[rows];
-			for (int i = 0; i < cols; i++)
-				for (int j = 0; j < rows; j++)
-				{
-					datapoint[i, j] = (float)data.GetValue(i, j);
-					maxpoint[j] += datapoint[i, j];
-				}
+			this.Properties.NumSeries = data.GetColumnCount();
+			datapoint = DataPoints(data);
+			maxpoint = CategoryTotals(datapoint);
 			stackedDirty = true;
-			this.SeriesCount = cols;
-			this.CategoryCount = rows;
+			this.SeriesCount = datapoint.GetLength(0);
 		}
 	}
 }

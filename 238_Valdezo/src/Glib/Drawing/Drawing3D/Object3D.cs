@@ -5,7 +5,7 @@ namespace Valdezo.Glib.Drawing.Drawing3D
 	/// <summary>
 	/// Abstract 3D object, any 3D model should inherit from this class.
 	/// </summary>
-	public abstract class Object3D
+	public abstract partial class Object3D
 	{
 		/// <summary>
 		/// The center point of 3D object

@@ -1,4 +1,4 @@
-// The piece of BezierCurve that builds its mesh.
+// The piece of BezierCurve that builds its Bezier mesh; its cardinal curves are sampled by Object3D's meshes.
 using System;
 using System.Collections;
 using System.ComponentModel;
@@ -9,47 +9,9 @@ namespace Valdezo.Glib.Drawing.Drawing3D
 {
 	public sealed partial class BezierCurve
 	{
-		/// <summary>
-		/// Builds the mesh of a band that follows the points and reaches width up along Y: one quad
-		/// between each pair of neighbouring points.
-		/// </summary>
-		private void MakeRibbon(Point3DF[] pts, float width)
+		protected override Point3DF[] CurveSegment(Point3DF pt0, Point3DF pt1, Point3DF pt2, Point3DF pt3, float tension, int resolution)
 		{
-			vertices = new Vector3D[pts.Length * 2];
-			for (int i = 0; i < pts.Length; i++)
-			{
-				vertices[i * 2] = new Vector3D(pts[i].X, pts[i].Y, pts[i].Z);
-				vertices[i * 2 + 1] = new Vector3D(pts[i].X, pts[i].Y + width, pts[i].Z);
-			}
-			faces = new Face[Math.Max(pts.Length - 1, 0)];
-			for (int i = 0; i < faces.Length; i++)
-				faces[i] = new Face(fillcolor, i * 2, i * 2 + 2, i * 2 + 3, i * 2 + 1);
-		}
-
-		/// <summary>The cardinal spline through the points, freq samples a segment, as a band.</summary>
-		private void MakeCanoncal(Point3DF[] pts, int freq, float width, float tension)
-		{
-			MakeRibbon(CanonicalCurve(pts, freq, tension, -1), width);
-		}
-
-		/// <summary>The spline through pts; only segment number segment when it is 0 or more.</summary>
-		private Point3DF[] CanonicalCurve(Point3DF[] pts, int freq, float tension, int segment)
-		{
-			ArrayList curve = new ArrayList();
-			for (int i = 0; i < pts.Length - 1; i++)
-			{
-				if (segment >= 0 && i != segment) continue;
-				Point3DF p0 = pts[Math.Max(i - 1, 0)], p3 = pts[Math.Min(i + 2, pts.Length - 1)];
-				Point3DF[] seg = CanonicalSegment(p0, pts[i], pts[i + 1], p3, tension, Math.Max(freq, 2));
-				for (int k = (curve.Count == 0 ? 0 : 1); k < seg.Length; k++) curve.Add(seg[k]);
-			}
-			return (Point3DF[])curve.ToArray(typeof(Point3DF));
-		}
-
-		/// <summary>Segment number segmentNumber of the cardinal spline, as a band.</summary>
-		private void MakeSegmentCurved(Point3DF[] pts, int freq, float width, float tension, int segmentNumber)
-		{
-			MakeRibbon(CanonicalCurve(pts, freq, tension, segmentNumber), width);
+			return CanonicalSegment(pt0, pt1, pt2, pt3, tension, resolution);
 		}
 
 		/// <summary>The Bezier curve of the control points, sampled freq times, as a band.</summary>
