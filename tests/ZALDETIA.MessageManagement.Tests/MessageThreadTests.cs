@@ -2,8 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Net;
-using System.Net.Sockets;
-using System.Text;
 using System.Threading;
 using Xunit;
 using ZALDETIA.ApplicationConfiguration;
@@ -20,35 +18,8 @@ namespace ZALDETIA.MessageManagement.Tests
         /// </summary>
         private static RemoteDataAccess.RemoteDataAccess StartServer(List<string> requests, string returnCode, string message, out HttpListener listener)
         {
-            TcpListener free = new TcpListener(IPAddress.Loopback, 0);
-            free.Start();
-            int port = ((IPEndPoint)free.LocalEndpoint).Port;
-            free.Stop();
-            HttpListener server = new HttpListener();
-            server.Prefixes.Add("http://127.0.0.1:" + port + "/");
-            server.Start();
-            new Thread(() =>
-            {
-                try
-                {
-                    while (true)
-                    {
-                        HttpListenerContext context = server.GetContext();
-                        lock (requests) requests.Add(new StreamReader(context.Request.InputStream).ReadToEnd());
-                        byte[] reply = Encoding.UTF8.GetBytes("<?xml version=\"1.0\" encoding=\"utf-8\"?><soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Body>"
-                            + "<GetCurrentMessageResponse xmlns=\"http://tempuri.org/\"><GetCurrentMessageResult>" + returnCode + "</GetCurrentMessageResult><message>"
-                            + System.Security.SecurityElement.Escape(message) + "</message></GetCurrentMessageResponse></soap:Body></soap:Envelope>");
-                        context.Response.ContentType = "text/xml; charset=utf-8";
-                        context.Response.OutputStream.Write(reply, 0, reply.Length);
-                        context.Response.Close();
-                    }
-                }
-                catch (Exception)
-                {
-                    // the listener was stopped
-                }
-            }) { IsBackground = true }.Start();
-            listener = server;
+            int port = SoapService.Start(requests, "<GetCurrentMessageResponse xmlns=\"http://tempuri.org/\"><GetCurrentMessageResult>" + returnCode
+                + "</GetCurrentMessageResult><message>" + System.Security.SecurityElement.Escape(message) + "</message></GetCurrentMessageResponse>", out listener);
 
             string config = Path.Combine(Path.GetDirectoryName(typeof(clsApplicationConfiguration).Assembly.Location), clsApplicationConfiguration.IPConfigFileName);
             File.WriteAllText(config, "<config><servers RemoteServer1=\"http://127.0.0.1:" + port + "\" QuoteService=\"/QuoteService.asmx\" /></config>");

@@ -3,8 +3,6 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Net;
-using System.Net.Sockets;
-using System.Text;
 using System.Threading;
 using System.Windows.Forms;
 using TormeVex;
@@ -117,34 +115,8 @@ namespace ZALDETIA.Reporting.Tests
         /// <summary>A local stand-in of the quote web service that answers IsQuoteLocked with the reason given.</summary>
         private static string QuoteService(int reason, List<string> requests, out HttpListener listener)
         {
-            TcpListener free = new TcpListener(IPAddress.Loopback, 0);
-            free.Start();
-            int port = ((IPEndPoint)free.LocalEndpoint).Port;
-            free.Stop();
-            HttpListener server = new HttpListener();
-            server.Prefixes.Add("http://127.0.0.1:" + port + "/");
-            server.Start();
-            new Thread(() =>
-            {
-                try
-                {
-                    while (true)
-                    {
-                        HttpListenerContext context = server.GetContext();
-                        lock (requests) requests.Add(new StreamReader(context.Request.InputStream).ReadToEnd());
-                        byte[] reply = Encoding.UTF8.GetBytes("<?xml version=\"1.0\" encoding=\"utf-8\"?><soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Body>"
-                            + "<IsQuoteLockedResponse xmlns=\"http://tempuri.org/\"><IsQuoteLockedResult>Success</IsQuoteLockedResult><reason>" + reason + "</reason></IsQuoteLockedResponse></soap:Body></soap:Envelope>");
-                        context.Response.ContentType = "text/xml; charset=utf-8";
-                        context.Response.OutputStream.Write(reply, 0, reply.Length);
-                        context.Response.Close();
-                    }
-                }
-                catch (Exception)
-                {
-                    // the listener was stopped
-                }
-            }) { IsBackground = true }.Start();
-            listener = server;
+            int port = SoapService.Start(requests, "<IsQuoteLockedResponse xmlns=\"http://tempuri.org/\"><IsQuoteLockedResult>Success</IsQuoteLockedResult><reason>"
+                + reason + "</reason></IsQuoteLockedResponse>", out listener);
             return "RemoteServer1=\"http://127.0.0.1:" + port + "\" QuoteService=\"/QuoteService.asmx\" ";
         }
 
