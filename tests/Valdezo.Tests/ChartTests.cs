@@ -94,6 +94,22 @@ public class ChartTests
         }
     }
 
+    [Fact]
+    public void MultipleChart_PutsEachBarOfItsSeriesOnItsCategoryLabel()
+    {
+        ValdezoChart chart = Chart(ChartTypes.Multiple, c => c.Style.DataPointLabel.Visible = true);
+        List<float> labels;
+        using (Bitmap bmp = Draw(chart)) labels = LabelCentres(bmp, chart.ChartControl.Plot.ViewportBound, true);
+        Dictionary<Point, RectangleF> bars = Regions(chart);
+
+        Assert.Equal(4, labels.Count);
+        for (int category = 0; category < 4; category++)
+        {
+            RectangleF bar = bars[new Point(0, category)];
+            Assert.InRange(bar.X + bar.Width / 2 - labels[category], -2f, 2f);
+        }
+    }
+
     /// <summary>
     /// The centres of the labels drawn beside the category axis: dark pixels in the band just
     /// past the tick marks, below the plot (vertical bars) or left of it (horizontal bars).

@@ -7,14 +7,20 @@ namespace Valdezo.Charts.Multiple
 {
 	public sealed partial class MultipleChart
 	{
+		/// <summary>The screen point of a series' value in a category, through the series' reference axes.</summary>
+		private PointF Place(int category, double value, MultipleProperties series)
+		{
+			return Plot.World2Screen(CheckLabelRef(series.LabelAxis, category), CheckValueRef(series.ValueAxis, value));
+		}
+
 		protected override void Render(Graphics g, Plot plot)
 		{
-			DrawMultipleSeries(g, plot, () => datapoint, false, Draw2DSeries, Update2DMultipleChartDataPoint);
+			DrawMultipleSeries(g, () => datapoint, Place, Draw2DSeries, Update2DMultipleChartDataPoint);
 		}
 
 		protected override void RenderView3D(Graphics g, Plot plot)
 		{
-			DrawMultipleSeries(g, plot, () => datapoint, false, DrawView3DSeries, (points, values, s) => UpdateView3DMultipleChartDataPoint(points, values, s, s));
+			DrawMultipleSeries(g, () => datapoint, Place, DrawView3DSeries, (points, values, s) => UpdateView3DMultipleChartDataPoint(points, values, s, s));
 		}
 
 		protected override void Render3D(Graphics g, Plot plot)

@@ -45,10 +45,11 @@ namespace Valdezo.Charts
 
 		/// <summary>
 		/// Draws every series through draw (2D or with the chart's depth), each given the screen
-		/// points of the one before it; stacked series sit on the running total of the ones before.
-		/// update records each series' data points.
+		/// points of the one before it; place puts a category's value on the screen through the
+		/// series' reference axes. Stacked series sit on the running total of the ones before.
+		/// update records each series' data points first, so that what is drawn gets its hit region.
 		/// </summary>
-		protected void DrawMultipleSeries(Graphics g, Plot plot, Func<double[,]> datapoint, bool horizontal,
+		protected void DrawMultipleSeries(Graphics g, Func<double[,]> datapoint, Func<int, double, MultipleProperties, PointF> place,
 			Action<Graphics, PointF[], PointF[], int, int, int, Color, MultipleProperties> draw, Action<PointF[], object[], int> update)
 		{
 			object[][] values = DrawnSeriesValues(datapoint);
@@ -63,11 +64,11 @@ namespace Valdezo.Charts
 				{
 					double value = (double)values[s][i];
 					if (BaseChartStyle.Stacked) value = total[i] += value;
-					points[s][i] = horizontal ? plot.World2Screen((float)value, i) : plot.World2Screen(i, (float)value);
+					points[s][i] = place(i, value, DrawnSeriesProperties(s));
 				}
+				update(points[s], values[s], s);
 				PointF[] old = s > 0 ? points[s - 1] : null;
 				draw(g, old, (PointF[])points[s].Clone(), old == null ? 0 : old.Length, points[s].Length, s, GetStyleColor(s), DrawnSeriesProperties(s));
-				update(points[s], values[s], s);
 			}
 		}
 
@@ -88,8 +89,8 @@ namespace Valdezo.Charts
 					float value = (float)(double)values[s][i];
 					points[i] = horizontal ? new Point3DF(value, s, i) : new Point3DF(i, s, value);
 				}
-				draw(g, points, s, GetStyleColor(s), DrawnSeriesProperties(s));
 				update(points, values[s], s);
+				draw(g, points, s, GetStyleColor(s), DrawnSeriesProperties(s));
 			}
 		}
 
