@@ -1,13 +1,18 @@
-// Stand-in for the maker's Base Camp web services (BaseCampServices.asmx), which can't be had here: a small
-// HTTP server on this machine answering the web methods that BaseCampCommon.DataAccess calls, from a data folder:
+// Stand-in for the maker's web services, which can't be had here: a small HTTP server on this
+// machine answering, from one data folder, the web methods the programs call on
+//   BaseCampServices.asmx/<Method>  (HTTP POST) what BaseCampCommon.DataAccess calls;
+//   SecureServices.asmx, AutoloaderServices.asmx  (SOAP) what the Autoloader calls (AutoloaderServices.cs);
+//   QuoteService.asmx  (SOAP) what ZALDETIA.RemoteDataAccess calls (QuoteService.cs).
+// The data folder:
 //   AutoloaderFiles.txt   files ("\name") that the Autoloader needs, one a line
 //   ThrottlingMax.txt     most Autoloaders that may run at once (none: no limit)
 //   UseBackup.txt         client names that use the backup, one a line
 //   Overrides\<AppName>.config   Autoloader configuration overrides of a client
 //   Updates\              the current Base Camp files
-//   Remote.log            the errors, messages and performance data that installs send
+//   Remote.log            the errors, messages, performance data and Autoloader status that installs send
+//   Users.xml, Applications.xml, <application>\, Quotes\, Messages\   see AutoloaderServices.cs and QuoteService.cs
 // The integration licence is always refused.
-// Start: mono BaseCampWebServices.exe http://127.0.0.1:8731/BaseCampWebServices/BaseCampServices.asmx/ <data folder>
+// Start: mono BaseCampWebServices.exe http://127.0.0.1:8731/ <data folder>
 using System;
 using System.Collections.Generic;
 using System.Collections.Specialized;
@@ -15,56 +20,100 @@ using System.IO;
 using System.Net;
 using System.Security.Cryptography;
 using System.Text;
+using System.Threading;
 using System.Web;
 using System.Xml;
 
 namespace BaseCampWebServices
 {
-    public static class Program
+    public partial class Program
     {
-        private static string m_sDataPath;
-        private static readonly Dictionary<string, int> m_oThrottlingCounts = new Dictionary<string, int>(StringComparer.OrdinalIgnoreCase);
+        private readonly string m_sDataPath;
+        private readonly Dictionary<string, int> m_oThrottlingCounts = new Dictionary<string, int>(StringComparer.OrdinalIgnoreCase);
+
+        public Program(string DataPath)
+        {
+            m_sDataPath = Path.GetFullPath(DataPath);
+        }
 
         public static void Main(string[] args)
         {
-            m_sDataPath = Path.GetFullPath(args[1]);
-            HttpListener oListener = new HttpListener();
-            oListener.Prefixes.Add(args[0]);
-            oListener.Start();
-            Console.WriteLine("Base Camp web services stand-in at " + args[0] + " serving " + m_sDataPath);
+            new Program(args[1]).Start(args[0]);
+            Console.WriteLine("Web services stand-in at " + args[0] + " serving " + Path.GetFullPath(args[1]));
+            Thread.Sleep(Timeout.Infinite);
+        }
 
-            while (true)
+        /// <summary>Answers the calls to the prefix on a background thread until the listener is closed.</summary>
+        public HttpListener Start(string Prefix)
+        {
+            HttpListener oListener = new HttpListener();
+            oListener.Prefixes.Add(Prefix);
+            oListener.Start();
+            new Thread(() => Serve(oListener)) { IsBackground = true }.Start();
+            return oListener;
+        }
+
+        private void Serve(HttpListener Listener)
+        {
+            while (Listener.IsListening)
             {
-                HttpListenerContext oContext = oListener.GetContext();
+                HttpListenerContext oContext;
                 try
                 {
-                    NameValueCollection oValues;
-                    using (StreamReader oReader = new StreamReader(oContext.Request.InputStream))
-                        oValues = HttpUtility.ParseQueryString(oReader.ReadToEnd());
-
-                    string sMethod = oContext.Request.Url.Segments[oContext.Request.Url.Segments.Length - 1];
-                    XmlDocument oDoc = new XmlDocument();
-                    oDoc.AppendChild(oDoc.CreateElement("Result"));
-                    bool bKnown;
+                    oContext = Listener.GetContext();
+                }
+                catch (Exception)
+                {
+                    return; // the listener was closed
+                }
+                byte[] bResponse;
+                try
+                {
                     lock (m_oThrottlingCounts)
-                        bKnown = Answer(sMethod, oValues, oDoc.DocumentElement);
-                    Console.WriteLine(sMethod + (bKnown ? "" : ": unknown"));
-
-                    byte[] bResponse = Encoding.UTF8.GetBytes(oDoc.OuterXml);
-                    oContext.Response.StatusCode = bKnown ? 200 : 404;
-                    oContext.Response.ContentType = "text/xml";
-                    oContext.Response.OutputStream.Write(bResponse, 0, bResponse.Length);
+                        bResponse = oContext.Request.Headers["SOAPAction"] != null ? AnswerSoap(oContext) : AnswerPost(oContext);
                 }
                 catch (Exception ex)
                 {
                     Console.WriteLine(ex.Message);
+                    bResponse = Encoding.UTF8.GetBytes(SoapCall.Fault(ex.Message));
                     oContext.Response.StatusCode = 500;
                 }
+                oContext.Response.ContentType = "text/xml; charset=utf-8";
+                oContext.Response.OutputStream.Write(bResponse, 0, bResponse.Length);
                 oContext.Response.Close();
             }
         }
 
-        private static bool Answer(string Method, NameValueCollection Values, XmlElement Result)
+        /// <summary>A SOAP call to SecureServices, AutoloaderServices or QuoteService, by the .asmx the path names.</summary>
+        private byte[] AnswerSoap(HttpListenerContext Context)
+        {
+            SoapCall oCall = new SoapCall(Context.Request.InputStream);
+            string sService = Path.GetFileNameWithoutExtension(Context.Request.Url.AbsolutePath);
+            bool bKnown = sService == "QuoteService" ? AnswerQuoteService(oCall) : AnswerAutoloader(oCall);
+            Console.WriteLine(sService + "." + oCall.Method + (bKnown ? "" : ": unknown"));
+            if (bKnown)
+                return Encoding.UTF8.GetBytes(oCall.Envelope());
+            Context.Response.StatusCode = 500;
+            return Encoding.UTF8.GetBytes(SoapCall.Fault("Unknown web method " + oCall.Method));
+        }
+
+        /// <summary>An HTTP POST to BaseCampServices.asmx/&lt;Method&gt;; the answer is a Result element.</summary>
+        private byte[] AnswerPost(HttpListenerContext Context)
+        {
+            NameValueCollection oValues;
+            using (StreamReader oReader = new StreamReader(Context.Request.InputStream))
+                oValues = HttpUtility.ParseQueryString(oReader.ReadToEnd());
+
+            string sMethod = Context.Request.Url.Segments[Context.Request.Url.Segments.Length - 1];
+            XmlDocument oDoc = new XmlDocument();
+            oDoc.AppendChild(oDoc.CreateElement("Result"));
+            bool bKnown = Answer(sMethod, oValues, oDoc.DocumentElement);
+            Console.WriteLine(sMethod + (bKnown ? "" : ": unknown"));
+            Context.Response.StatusCode = bKnown ? 200 : 404;
+            return Encoding.UTF8.GetBytes(oDoc.OuterXml);
+        }
+
+        private bool Answer(string Method, NameValueCollection Values, XmlElement Result)
         {
             string sClient = Values["ClientName"] ?? string.Empty;
             int iCount;
@@ -109,17 +158,22 @@ namespace BaseCampWebServices
                 case "WriteRemoteError":
                 case "WriteRemoteMessage":
                 case "SubmitPerformanceData":
-                    StringBuilder oEntry = new StringBuilder(DateTime.Now.ToString("s") + " " + Method);
+                    StringBuilder oEntry = new StringBuilder();
                     foreach (string sKey in Values.AllKeys)
                         oEntry.Append(" " + sKey + "=" + Values[sKey]);
-                    File.AppendAllText(Path.Combine(m_sDataPath, "Remote.log"), oEntry.ToString() + Environment.NewLine);
+                    WriteRemoteLog(Method, oEntry.ToString());
                     return true;
                 default:
                     return false;
             }
         }
 
-        private static void AddUpdates(XmlElement Result, bool ForCompare, string[] FilesNeeded)
+        private void WriteRemoteLog(string Method, string Entry)
+        {
+            File.AppendAllText(Path.Combine(m_sDataPath, "Remote.log"), DateTime.Now.ToString("s") + " " + Method + Entry + Environment.NewLine);
+        }
+
+        private void AddUpdates(XmlElement Result, bool ForCompare, string[] FilesNeeded)
         {
             string sUpdates = Path.Combine(m_sDataPath, "Updates");
             if (!Directory.Exists(sUpdates)) return;
@@ -138,16 +192,18 @@ namespace BaseCampWebServices
             }
         }
 
-        private static string[] Lines(string FileName)
+        private string[] Lines(string FileName)
         {
             string sFile = Path.Combine(m_sDataPath, FileName);
             return File.Exists(sFile) ? File.ReadAllLines(sFile) : new string[0];
         }
 
+        /// <summary>A child element in the parent's namespace holding the value as text.</summary>
         private static XmlElement Add(XmlElement Parent, string Name, string Value)
         {
-            XmlElement oNode = Parent.OwnerDocument.CreateElement(Name);
-            oNode.InnerText = Value;
+            XmlElement oNode = Parent.OwnerDocument.CreateElement(Name, Parent.NamespaceURI);
+            if (Value != null)
+                oNode.InnerText = Value;
             Parent.AppendChild(oNode);
             return oNode;
         }

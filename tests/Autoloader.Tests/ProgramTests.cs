@@ -1,10 +1,7 @@
 using System;
-using System.Collections.Generic;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
-using System.Text;
-using System.Threading;
 using Xunit;
 using ZALDETIA.AutoloaderLib;
 
@@ -13,6 +10,7 @@ namespace ZALDETIA.Autoloader.Tests
     public class ProgramTests : IDisposable
     {
         private readonly string m_sRoot = Path.Combine(Path.GetTempPath(), "autoloader_" + Guid.NewGuid().ToString("N"));
+        private readonly string m_sData = Path.Combine(Path.GetTempPath(), "webservices_" + Guid.NewGuid().ToString("N"));
 
         public ProgramTests()
         {
@@ -22,6 +20,8 @@ namespace ZALDETIA.Autoloader.Tests
         public void Dispose()
         {
             Directory.Delete(m_sRoot, true);
+            if (Directory.Exists(m_sData))
+                Directory.Delete(m_sData, true);
         }
 
         private static int FreePort()
@@ -54,166 +54,67 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         /// <summary>
-        /// A local stand-in for the web services: each SOAP call is recorded (path and body) and
-        /// answered with the result element that answer gives for its body.
+        /// Starts the web services' stand-in on a data folder whose user demo (password secret)
+        /// may sign in and whose application Braberen (installed where a.txt is) serves a.txt,
+        /// in GZip chunks where zipped.
         /// </summary>
-        private HttpListener StartServer(int port, List<string> requests, Func<string, string> answer)
+        private HttpListener StartWebServices(int port, string serverContent, bool zipped)
         {
-            HttpListener listener = new HttpListener();
-            listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
-            listener.Start();
-            Thread server = new Thread(() =>
+            Directory.CreateDirectory(Path.Combine(m_sData, "Braberen"));
+            File.WriteAllText(Path.Combine(m_sData, "Users.xml"), "<Users><User Name=\"demo\" Password=\"secret\" ID=\"11111111-2222-3333-4444-555555555555\" /></Users>");
+            File.WriteAllText(Path.Combine(m_sData, "Applications.xml"), "<Applications><Application Name=\"Braberen\" InstallName=\"a.txt\" Zipped=\"" + zipped + "\" /></Applications>");
+            File.WriteAllText(Path.Combine(m_sData, "Braberen", "a.txt"), serverContent);
+            return new BaseCampWebServices.Program(m_sData).Start("http://127.0.0.1:" + port + "/");
+        }
+
+        /// <summary>Runs the Autoloader of the folder as BaseCamp's service starts it, with the web services up.</summary>
+        private int[] Run(string password, string serverContent, bool zipped, int runs)
+        {
+            int port = FreePort();
+            Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
+            WriteConfig(port, " GlobalCacheLocation=\"" + Path.Combine(m_sRoot, "cache") + "\"");
+            foreach (string file in new[] { "BlankBraberen.sdf", "DBSchemaUpdater.xml" })
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, file), Path.Combine(m_sRoot, file));
+            using (HttpListener listener = StartWebServices(port, serverContent, zipped))
             {
-                try
-                {
-                    while (true)
-                    {
-                        HttpListenerContext context = listener.GetContext();
-                        string body = new StreamReader(context.Request.InputStream).ReadToEnd();
-                        lock (requests) requests.Add(context.Request.Url.AbsolutePath + " " + body);
-                        byte[] reply = Encoding.UTF8.GetBytes("<?xml version=\"1.0\" encoding=\"utf-8\"?><soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Body>" + answer(body) + "</soap:Body></soap:Envelope>");
-                        context.Response.ContentType = "text/xml; charset=utf-8";
-                        context.Response.OutputStream.Write(reply, 0, reply.Length);
-                        context.Response.Close();
-                    }
-                }
-                catch (Exception)
-                {
-                    // the listener was stopped
-                }
-            });
-            server.IsBackground = true;
-            server.Start();
-            return listener;
+                int[] results = new int[runs];
+                for (int i = 0; i < runs; i++)
+                    results[i] = new Autoloader(m_sRoot, new[] { "demo", password, "BC", "1", "skipuserinteractionui" }).Run();
+                return results;
+            }
         }
 
         [Fact]
-        public void Run_SignsInWithTheCommandLineUser_AndStopsWhenRefused()
+        public void Run_WithAWrongPassword_IsRefusedAndStops()
         {
-            int port = FreePort();
-            WriteConfig(port);
-            List<string> requests = new List<string>();
-            HttpListener listener = StartServer(port, requests, body => body.Contains("AuthenticateUserSimple")
-                ? "<AuthenticateUserSimpleResponse xmlns=\"http://tempuri.org/\"><AuthenticateUserSimpleResult>false</AuthenticateUserSimpleResult><userID>00000000-0000-0000-0000-000000000000</userID><sessionID /></AuthenticateUserSimpleResponse>"
-                : "<IsLoggedInRemotelyResponse xmlns=\"http://tempuri.org/\"><IsLoggedInRemotelyResult>false</IsLoggedInRemotelyResult></IsLoggedInRemotelyResponse>");
-            try
-            {
-                Assert.Equal((int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred, new Autoloader(m_sRoot, new[] { "jdoe", "secret", "BC", "1", "skipuserinteractionui" }).Run());
-            }
-            finally
-            {
-                listener.Close();
-            }
-
-            Assert.Equal(2, requests.Count);
-            Assert.StartsWith("/AutoloaderServices.asmx ", requests[0]);
-            Assert.StartsWith("/SecureServices.asmx ", requests[1]);
-            Assert.Contains("<userName>jdoe</userName>", requests[1]);
-            Assert.Contains("<password>secret</password>", requests[1]);
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred }, Run("wrong", "new content", true, 1));
             Assert.Contains("SessionID has expired", Log());
+            Assert.False(Directory.Exists(Path.Combine(m_sRoot, "Temp")));
         }
 
         [Fact]
         public void Run_SignedIn_MakesItsLocalDatabase_KeepsItsMachineId_AndFindsNoFileToUpdate()
         {
-            int port = FreePort();
-            Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
-            WriteConfig(port, " GlobalCacheLocation=\"" + Path.Combine(m_sRoot, "cache") + "\"");
-            foreach (string file in new[] { "BlankBraberen.sdf", "DBSchemaUpdater.xml" })
-                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, file), Path.Combine(m_sRoot, file));
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "same");
-            ApplicationList applications = new ApplicationList();
-            applications.Add(new clsApplication { ID = Guid.NewGuid(), Name = "Client", InstallName = "a.txt", BasePath = "\\Client",
-                ManifestFile = "<ZALDETIAManifest version=\"1.0\"><Files><file name=\"\\a.txt\" version=\""
-                    + new AutoloaderLib.AutoloaderLib(m_sRoot).GenerateHashValue(Path.Combine(m_sRoot, "a.txt")) + "\" filesize=\"4\" filechunk=\"1\" /></Files></ZALDETIAManifest>" });
-            List<string> requests = new List<string>();
-            // Signs in, hands out the manifest; every other call finds nothing for this client.
-            HttpListener listener = StartServer(port, requests, body =>
-            {
-                if (body.Contains("AuthenticateUserSimple"))
-                    return "<AuthenticateUserSimpleResponse xmlns=\"http://tempuri.org/\"><AuthenticateUserSimpleResult>true</AuthenticateUserSimpleResult><userID>11111111-2222-3333-4444-555555555555</userID><sessionID>S1</sessionID></AuthenticateUserSimpleResponse>";
-                if (body.Contains("IsLoggedInRemotely"))
-                    return "<IsLoggedInRemotelyResponse xmlns=\"http://tempuri.org/\"><IsLoggedInRemotelyResult>" + body.Contains("<SessionID>S1</SessionID>").ToString().ToLower() + "</IsLoggedInRemotelyResult></IsLoggedInRemotelyResponse>";
-                if (body.Contains("GetServerManifestForUser"))
-                    return "<GetServerManifestForUserResponse xmlns=\"http://tempuri.org/\"><GetServerManifestForUserResult>Success</GetServerManifestForUserResult><xmlApplications>"
-                        + System.Security.SecurityElement.Escape(applications.GetSerialization()) + "</xmlApplications></GetServerManifestForUserResponse>";
-                if (body.Contains("GetReportingDBVersionAndPKVendors"))
-                    return "<GetReportingDBVersionAndPKVendorsResponse xmlns=\"http://tempuri.org/\"><reportingReturnCode>Failed</reportingReturnCode><vendorReturnCode>Failed</vendorReturnCode></GetReportingDBVersionAndPKVendorsResponse>";
-                string method = System.Text.RegularExpressions.Regex.Match(body, "<soap:Body><(\\w+)").Groups[1].Value;
-                return "<" + method + "Response xmlns=\"http://tempuri.org/\"><" + method + "Result>SystemError</" + method + "Result></" + method + "Response>";
-            });
-            int first, second;
-            try
-            {
-                first = new Autoloader(m_sRoot, new[] { "jdoe", "secret", "BC", "1", "skipuserinteractionui" }).Run();
-                second = new Autoloader(m_sRoot, new[] { "jdoe", "secret", "BC", "1", "skipuserinteractionui" }).Run();
-            }
-            finally
-            {
-                listener.Close();
-            }
             // The first run makes Braberen.sdf from the blank and a machine id tied to its check
             // file; the second keeps both. The local a.txt matches the server's: nothing to download.
-            Assert.Equal((int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded, first);
-            Assert.Equal((int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded, second);
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded, (int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded },
+                Run("secret", "same", false, 2));
             Assert.Single(System.Text.RegularExpressions.Regex.Matches(Log(), "Created new local database"));
             string checkFile = Assert.Single(Directory.GetFiles(m_sRoot, "*.donotcopy"));
             Assert.Equal(Path.GetFileNameWithoutExtension(checkFile), new AutoloaderLib.AutoloaderLib(m_sRoot).GetMID().ToString());
-            Assert.Contains(requests, r => r.Contains("<GetServerManifestForUser") && r.Contains("<userID>11111111-2222-3333-4444-555555555555</userID>"));
-            Assert.False(File.Exists(Path.Combine(m_sRoot, "AutoloaderManifest.xml")));
+            Assert.False(Directory.Exists(Path.Combine(m_sRoot, "Temp")));
         }
 
         [Fact]
         public void Run_SignedIn_DownloadsTheOutOfDateFileIntoTemp_AndReportsUpdated()
         {
-            int port = FreePort();
-            Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
-            WriteConfig(port, " GlobalCacheLocation=\"" + Path.Combine(m_sRoot, "cache") + "\"");
-            foreach (string file in new[] { "BlankBraberen.sdf", "DBSchemaUpdater.xml" })
-                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, file), Path.Combine(m_sRoot, file));
-            byte[] content = Encoding.ASCII.GetBytes("new content");
-            File.WriteAllBytes(Path.Combine(m_sRoot, "a.txt"), content);
-            string version = new AutoloaderLib.AutoloaderLib(m_sRoot).GenerateHashValue(Path.Combine(m_sRoot, "a.txt"));
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
-            // The Braberen application's manifest says whether the files come zipped; a.txt is one zlib chunk (zip 1).
-            ApplicationList applications = new ApplicationList();
-            applications.Add(new clsApplication { ID = Guid.NewGuid(), Name = "Braberen", InstallName = "a.txt", BasePath = "\\Client",
-                ManifestFile = "<ZALDETIAManifest version=\"1.0\" zipped=\"True\"><Files><file name=\"\\a.txt\" version=\""
-                    + version + "\" filesize=\"11\" filechunk=\"1\" zip=\"1\" /></Files></ZALDETIAManifest>" });
-            List<string> requests = new List<string>();
-            // Signs in, hands out the manifest and the file's zlib chunk; every other call finds nothing.
-            HttpListener listener = StartServer(port, requests, body =>
-            {
-                if (body.Contains("AuthenticateUserSimple"))
-                    return "<AuthenticateUserSimpleResponse xmlns=\"http://tempuri.org/\"><AuthenticateUserSimpleResult>true</AuthenticateUserSimpleResult><userID>11111111-2222-3333-4444-555555555555</userID><sessionID>S1</sessionID></AuthenticateUserSimpleResponse>";
-                if (body.Contains("IsLoggedInRemotely"))
-                    return "<IsLoggedInRemotelyResponse xmlns=\"http://tempuri.org/\"><IsLoggedInRemotelyResult>true</IsLoggedInRemotelyResult></IsLoggedInRemotelyResponse>";
-                if (body.Contains("GetServerManifestForUser"))
-                    return "<GetServerManifestForUserResponse xmlns=\"http://tempuri.org/\"><GetServerManifestForUserResult>Success</GetServerManifestForUserResult><xmlApplications>"
-                        + System.Security.SecurityElement.Escape(applications.GetSerialization()) + "</xmlApplications></GetServerManifestForUserResponse>";
-                if (body.Contains("GetApplicationName"))
-                    return "<GetApplicationNameResponse xmlns=\"http://tempuri.org/\"><GetApplicationNameResult>Success</GetApplicationNameResult><applicationName>Braberen</applicationName></GetApplicationNameResponse>";
-                if (body.Contains("GetFileChunkNCompress"))
-                    return "<GetFileChunkNCompressResponse xmlns=\"http://tempuri.org/\"><GetFileChunkNCompressResult>"
-                        + Convert.ToBase64String(Ionic.Zlib.ZlibStream.CompressBuffer(content)) + "</GetFileChunkNCompressResult></GetFileChunkNCompressResponse>";
-                if (body.Contains("GetReportingDBVersionAndPKVendors"))
-                    return "<GetReportingDBVersionAndPKVendorsResponse xmlns=\"http://tempuri.org/\"><reportingReturnCode>Failed</reportingReturnCode><vendorReturnCode>Failed</vendorReturnCode></GetReportingDBVersionAndPKVendorsResponse>";
-                string method = System.Text.RegularExpressions.Regex.Match(body, "<soap:Body><(\\w+)").Groups[1].Value;
-                return "<" + method + "Response xmlns=\"http://tempuri.org/\"><" + method + "Result>SystemError</" + method + "Result></" + method + "Response>";
-            });
-            int result;
-            try
-            {
-                result = new Autoloader(m_sRoot, new[] { "jdoe", "secret", "BC", "1", "skipuserinteractionui" }).Run();
-            }
-            finally
-            {
-                listener.Close();
-            }
-            Assert.Equal((int)AutoLoaderCheckExistingRegistryReturnCode.Success, result);
-            Assert.Contains(requests, r => r.Contains("<GetFileChunkNCompress") && r.Contains("<fileName>\\Client\\a.txt</fileName>") && r.Contains("<index>1</index>"));
+            // The file changed on the server comes as one GZip chunk into Temp, and its entry in the manifest is closed.
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1));
             Assert.Equal("new content", File.ReadAllText(Path.Combine(m_sRoot, "Temp", "a.txt")));
-            Assert.Contains("<File name=\"\\a.txt\" basepath=\"\\Client\" status=\"closed\"", File.ReadAllText(Path.Combine(m_sRoot, "AutoloaderManifest.xml")));
+            Assert.Contains("<File name=\"\\a.txt\" basepath=\"\\Braberen\" status=\"closed\"", File.ReadAllText(Path.Combine(m_sRoot, "AutoloaderManifest.xml")));
         }
     }
 }

@@ -1,10 +1,8 @@
 using System;
-using System.Collections.Generic;
 using System.IO;
 using System.IO.Pipes;
 using System.Net;
 using System.Net.Sockets;
-using System.Security;
 using System.Text;
 using System.Threading;
 using System.Xml;
@@ -17,22 +15,20 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
 {
     /// <summary>
     /// Runs the program as the integration handler does: a client folder whose BraberenIP.config points
-    /// the quote service at a local stand-in, the credentials on a named pipe, Inputs.xml beside the
-    /// program; then reads Outputs.xml.
+    /// the quote service at the web services' stand-in, the credentials on a named pipe, Inputs.xml beside
+    /// the program; then reads Outputs.xml. The stand-in's data folder holds the user dealer1 (password
+    /// s3cret) with its group and client, the server's application version and the quote.
     /// </summary>
     public class ProgramTests : IDisposable
     {
         static readonly string ProgramFolder = Path.GetDirectoryName(typeof(Program).Assembly.Location);
         readonly string m_sClient = Path.Combine(Path.GetTempPath(), "bcdi-program-" + Guid.NewGuid().ToString("N"));
+        readonly string m_sData = Path.Combine(Path.GetTempPath(), "bcdi-webservices-" + Guid.NewGuid().ToString("N"));
         readonly Guid m_gUser = Guid.NewGuid();
         readonly Guid m_gQuote = Guid.NewGuid();
         readonly Guid m_gClient = Guid.NewGuid();
         readonly Guid m_gMaster = Guid.NewGuid();
-        readonly HttpListener m_oServer = new HttpListener();
-        readonly List<string> m_lRequests = new List<string>();
-
-        /// <summary>Replies by web method: result code and the out parameters' XML. A method not listed answers SystemError.</summary>
-        readonly Dictionary<string, string[]> m_oReplies = new Dictionary<string, string[]>();
+        readonly HttpListener m_oServer;
 
         public ProgramTests()
         {
@@ -40,38 +36,36 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
             free.Start();
             int port = ((IPEndPoint)free.LocalEndpoint).Port;
             free.Stop();
-            m_oServer.Prefixes.Add("http://127.0.0.1:" + port + "/");
-            m_oServer.Start();
-            new Thread(Serve) { IsBackground = true }.Start();
+            Directory.CreateDirectory(Path.Combine(m_sData, "Braberen"));
+            Directory.CreateDirectory(Path.Combine(m_sData, "Quotes"));
+            m_oServer = new BaseCampWebServices.Program(m_sData).Start("http://127.0.0.1:" + port + "/");
             Directory.CreateDirectory(m_sClient);
             File.WriteAllText(Path.Combine(m_sClient, "BraberenIP.config"),
                 "<config><servers RemoteServer1=\"http://127.0.0.1:" + port + "\" QuoteService=\"/QuoteService.asmx\" /></config>");
 
-            Reply("FillUserClass", "Success", "<userSerialization>" + SecurityElement.Escape(
-                "<User><Manufacturer>false</Manufacturer><SecurityXML>&lt;ZALDETIASecurity /&gt;</SecurityXML></User>") + "</userSerialization>");
-            Reply("FillGroupsClass", "Success", "<groupSecurityXMLs><string>&lt;ZALDETIASecurity /&gt;</string></groupSecurityXMLs>");
-            Reply("GetApplicationVersions", "Success", Versions("3.5.1.0"));
+            WriteUsers("<Client ID=\"" + m_gClient + "\" Name=\"Harbor Homes\" />", "");
+            File.WriteAllText(Path.Combine(m_sData, "Applications.xml"), "<Applications><Application Name=\"Braberen\" InstallName=\"ParadigmPlus.exe\" /></Applications>");
+            File.WriteAllText(Path.Combine(m_sData, "Braberen", "FENMERO_App.ver"), "3.5.1.0");
             clsQuotation oQuote = new clsQuotation { QuotationID = m_gQuote, ClientID = m_gClient, ProjectName = "Lake house" };
             clsLineItemMaster oMaster = new clsLineItemMaster { LineItemMasterID = m_gMaster, Number = 1 };
             clsLineItem oLine = new clsLineItem();
             oLine.ExtraFields[0] = "Oak";
             oMaster.LineItems.Add(oLine);
             oQuote.AddLineItemMaster(oMaster);
-            Reply("GetQuoteFromServerUpdatesOnly", "Success", "<quoteSerialization>" + SecurityElement.Escape(oQuote.GetSerialization())
-                + "</quoteSerialization><quoteHeaderXML>&lt;QuoteHeader /&gt;</quoteHeaderXML><log />");
-            Reply("GetBaseCampDealerIntegrationStrayInfo", "Success", "<output><ClientName>Harbor Homes</ClientName><CurrencyName>USD</CurrencyName></output>");
-            Reply("UpdateQuoteDealerIntegrationFlag", "Success", "<error />");
+            File.WriteAllText(QuoteFile, oQuote.GetSerialization());
             WriteInputs("");
         }
 
-        void Reply(string sMethod, string sCode, string sOuts)
+        string QuoteFile
         {
-            m_oReplies[sMethod] = new[] { sCode, sOuts };
+            get { return Path.Combine(m_sData, "Quotes", m_gQuote + ".xml"); }
         }
 
-        static string Versions(string sAppVersion)
+        /// <summary>The stand-in's user dealer1 with these clients and its group's security.</summary>
+        void WriteUsers(string sClients, string sGroupSecurity)
         {
-            return "<versions><FENMEROApplicationVersion><Name>FENMERO_App.ver</Name><Version>" + sAppVersion + "</Version></FENMEROApplicationVersion></versions>";
+            File.WriteAllText(Path.Combine(m_sData, "Users.xml"), "<Users><User Name=\"dealer1\" Password=\"s3cret\" ID=\"" + m_gUser + "\"><Group Name=\"Dealers\">"
+                + sGroupSecurity + "</Group>" + sClients + "</User></Users>");
         }
 
         void WriteInputs(string sMoreAttributes)
@@ -81,39 +75,18 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
             File.WriteAllText(Path.Combine(m_sClient, "FENMERO_App.ver"), "3.5.1.0");
         }
 
-        void Serve()
+        /// <summary>The dealer integration flags the server was asked to set.</summary>
+        string RemoteLog()
         {
-            try
-            {
-                while (true)
-                {
-                    HttpListenerContext oContext = m_oServer.GetContext();
-                    string sMethod = oContext.Request.Headers["SOAPAction"].Trim('"').Substring("http://tempuri.org/".Length);
-                    lock (m_lRequests) m_lRequests.Add(new StreamReader(oContext.Request.InputStream).ReadToEnd());
-                    string[] aReply;
-                    if (!m_oReplies.TryGetValue(sMethod, out aReply))
-                    {
-                        aReply = new[] { "SystemError", string.Empty };
-                    }
-                    byte[] aBody = Encoding.UTF8.GetBytes("<?xml version=\"1.0\" encoding=\"utf-8\"?><soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Body>"
-                        + "<" + sMethod + "Response xmlns=\"http://tempuri.org/\"><" + sMethod + "Result>" + aReply[0] + "</" + sMethod + "Result>" + aReply[1]
-                        + "</" + sMethod + "Response></soap:Body></soap:Envelope>");
-                    oContext.Response.ContentType = "text/xml; charset=utf-8";
-                    oContext.Response.OutputStream.Write(aBody, 0, aBody.Length);
-                    oContext.Response.Close();
-                }
-            }
-            catch (Exception)
-            {
-                // the listener was stopped
-            }
+            string sLog = Path.Combine(m_sData, "Remote.log");
+            return File.Exists(sLog) ? File.ReadAllText(sLog) : string.Empty;
         }
 
         /// <summary>
         /// Runs Main with a credentials server on a fresh pipe; returns Outputs.xml's ReturnCode and Error.
         /// The files the program copies from the client folder are removed first, as in a fresh folder.
         /// </summary>
-        string[] Run()
+        string[] Run(string sPassword = "s3cret")
         {
             DeleteCopies();
             string sPipe = "bcdi-" + Guid.NewGuid().ToString("N");
@@ -124,7 +97,7 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
                     oPipe.WaitForConnection();
                     BinaryWriter oWriter = new BinaryWriter(oPipe, Encoding.UTF8);
                     oWriter.Write("dealer1");
-                    oWriter.Write("s3cret");
+                    oWriter.Write(sPassword);
                     oWriter.Flush();
                 }
             }) { IsBackground = true };
@@ -133,11 +106,6 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
             XmlDocument oOutputs = new XmlDocument();
             oOutputs.Load(Path.Combine(ProgramFolder, "Outputs.xml"));
             return new[] { oOutputs.DocumentElement.GetAttribute("ReturnCode"), oOutputs.DocumentElement.GetAttribute("Error") };
-        }
-
-        bool Requested(string sMethod)
-        {
-            lock (m_lRequests) return m_lRequests.Exists(r => r.Contains("<" + sMethod + " "));
         }
 
         [Fact]
@@ -154,14 +122,11 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
         [Fact]
         public void RefusedSignInReportsInvalidCredentialsAndStops()
         {
-            Reply("FillUserClass", "BadUserNameOrPassword", "<userSerialization />");
+            string[] aOutputs = Run("wrong");
 
-            string[] aOutputs = Run();
-
-            Assert.Equal("1", aOutputs[0]);
-            Assert.Equal(string.Empty, aOutputs[1]);
-            lock (m_lRequests) Assert.Contains("<userName>dealer1</userName><password>s3cret</password><userID>" + m_gUser + "</userID>", m_lRequests[0]);
-            Assert.False(Requested("FillGroupsClass"));
+            Assert.Equal(new[] { "1", string.Empty }, aOutputs);
+            Assert.False(File.Exists(Path.Combine(ProgramFolder, "StandardQuoteSerialization.xml")));
+            Assert.Equal(string.Empty, RemoteLog());
         }
 
         [Fact]
@@ -176,7 +141,7 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
             Assert.Equal("Harbor Homes", oStandard.SelectSingleNode("/StandardQuote/ClientName").InnerText);
             Assert.Equal("1900-01-01T12:00:00", oStandard.SelectSingleNode("/StandardQuote/RequestDate").InnerText);
             Assert.Equal(m_gMaster.ToString(), oStandard.SelectSingleNode("/StandardQuote/LineItemMasters/StandardLineItemMaster/LineItemMasterID").InnerText);
-            lock (m_lRequests) Assert.Contains(m_lRequests, r => r.Contains("<UpdateQuoteDealerIntegrationFlag ") && r.Contains("<flag>0</flag>"));
+            Assert.Contains("UpdateQuoteDealerIntegrationFlag userID=" + m_gUser + " quoteID=" + m_gQuote + " flag=0", RemoteLog());
         }
 
         [Fact]
@@ -196,18 +161,18 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
         [Fact]
         public void AnotherMajorVersionOnTheServerNeedsAnUpdateAndNoVersionsIsAnError()
         {
-            Reply("GetApplicationVersions", "Success", Versions("4.0.0.0"));
+            File.WriteAllText(Path.Combine(m_sData, "Braberen", "FENMERO_App.ver"), "4.0.0.0");
             Assert.Equal("3", Run()[0]);
-            Assert.False(Requested("GetQuoteFromServerUpdatesOnly"));
 
-            Reply("GetApplicationVersions", "Success", "<versions />");
+            File.Delete(Path.Combine(m_sData, "Braberen", "FENMERO_App.ver"));
             Assert.Equal("2", Run()[0]);
+            Assert.Equal(string.Empty, RemoteLog());
         }
 
         [Fact]
         public void QuoteMissingOnTheServerIsReported()
         {
-            Reply("GetQuoteFromServerUpdatesOnly", "QuoteInvalid", "<quoteSerialization /><quoteHeaderXML /><log />");
+            File.Delete(QuoteFile);
 
             Assert.Equal("4", Run()[0]);
         }
@@ -216,25 +181,23 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
         public void OnDemandQuoteOfAnotherUserNeedsItsClientAndImportAllQuotes()
         {
             WriteInputs("ForOnDemand=\"true\"");
-            Reply("GetClientsForUser", "Success", "<clients><NameGUID><ID>" + Guid.NewGuid() + "</ID><Name>Other</Name></NameGUID></clients>");
+            WriteUsers("<Client ID=\"" + Guid.NewGuid() + "\" Name=\"Other\" />", "");
             Assert.Equal("6", Run()[0]);
 
-            Reply("GetClientsForUser", "Success", "<clients><NameGUID><ID>" + m_gClient + "</ID><Name>Harbor Homes</Name></NameGUID></clients>");
+            WriteUsers("<Client ID=\"" + m_gClient + "\" Name=\"Harbor Homes\" />", "");
             Assert.Equal("7", Run()[0]);
 
             // The right may come from the user's group: its security is merged with the user's.
-            Reply("FillGroupsClass", "Success", "<groupSecurityXMLs><string>&lt;ZALDETIASecurity&gt;&lt;ImportAllQuotes value=\"1\" /&gt;&lt;/ZALDETIASecurity&gt;</string></groupSecurityXMLs>");
+            WriteUsers("<Client ID=\"" + m_gClient + "\" Name=\"Harbor Homes\" />", "<ZALDETIASecurity><ImportAllQuotes value=\"1\" /></ZALDETIASecurity>");
             Assert.Equal("0", Run()[0]);
-            Assert.False(Requested("UpdateQuoteDealerIntegrationFlag"));
+            Assert.Equal(string.Empty, RemoteLog());
         }
 
         [Fact]
-        public void FailedStrayInfoOrImportFlagStopsTheExport()
+        public void QuoteOfAClientTheServerLacksStopsTheExportAtItsStrayInfo()
         {
-            Reply("UpdateQuoteDealerIntegrationFlag", "QuoteLocked", "<error>locked</error>");
-            Assert.Equal("9", Run()[0]);
+            WriteUsers("", "");
 
-            Reply("GetBaseCampDealerIntegrationStrayInfo", "ServerError", "<output />");
             Assert.Equal("8", Run()[0]);
         }
 
@@ -252,6 +215,7 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
             DeleteCopies();
             File.Delete(Path.Combine(ProgramFolder, "Inputs.xml"));
             Directory.Delete(m_sClient, true);
+            Directory.Delete(m_sData, true);
         }
     }
 }

@@ -1,0 +1,277 @@
+// Stand-in for the maker's SecureServices and AutoloaderServices (part of the BaseCampWebServices
+// stand-in): the SOAP web methods the Autoloader calls, answered from the data folder:
+//   Users.xml          <Users><User Name=".." Password=".." ID="guid" [Manufacturer="true"]>
+//                        <Security>security XML</Security> <Group Name="..">security XML</Group>
+//                        <Client ID="guid" Name=".." [Inactive="true"] [Prospect="true"] /></User></Users>
+//   Applications.xml   <Applications><Application Name=".." InstallName=".." [Zipped="True"] /></Applications>
+//   <application name>\   the files of each application, served to the client folder in 90 KB
+//                      chunks (GZip-compressed where the application is Zipped)
+// Sign-in opens a session that lasts while the stand-in runs; a wrong password is refused. Status
+// and log calls go to Remote.log.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.IO.Compression;
+using System.Linq;
+using System.Security.Cryptography;
+using System.Text;
+using System.Xml;
+
+namespace BaseCampWebServices
+{
+    public partial class Program
+    {
+        /// <summary>The chunk the Autoloader reads a file by (AutoloaderLib.CHUNK_SIZE).</summary>
+        private const int CHUNK_SIZE = 92160;
+
+        /// <summary>The open sessions.</summary>
+        private readonly HashSet<string> m_oSessions = new HashSet<string>();
+
+        private bool AnswerAutoloader(SoapCall Call)
+        {
+            XmlElement oReply = Call.Response;
+            switch (Call.Method)
+            {
+                case "AuthenticateUserSimple":
+                    XmlElement oUser = SignIn(Call);
+                    string sSession = oUser == null ? string.Empty : Guid.NewGuid().ToString();
+                    if (oUser != null)
+                        m_oSessions.Add(sSession);
+                    Add(oReply, "AuthenticateUserSimpleResult", oUser == null ? "false" : "true");
+                    Add(oReply, "userID", oUser == null ? Guid.Empty.ToString() : oUser.GetAttribute("ID"));
+                    Add(oReply, "sessionID", sSession);
+                    return true;
+                case "IsLoggedInRemotely":
+                    Add(oReply, "IsLoggedInRemotelyResult", m_oSessions.Contains(Call.SessionID ?? string.Empty) ? "true" : "false");
+                    return true;
+                case "GetServerManifestForUser":
+                    bool bKnownUser = User(Call["userID"]) != null;
+                    Add(oReply, "GetServerManifestForUserResult", bKnownUser ? "Success" : "BadUserID");
+                    Add(oReply, "xmlApplications", bKnownUser ? ApplicationsXml() : string.Empty);
+                    return true;
+                case "GetApplicationName":
+                    XmlElement oApplication = Applications().FirstOrDefault(a => ApplicationID(a).ToString() == Call["applicationID"]);
+                    Add(oReply, "GetApplicationNameResult", oApplication == null ? "SystemError" : "Success");
+                    Add(oReply, "applicationName", oApplication == null ? string.Empty : oApplication.GetAttribute("Name"));
+                    return true;
+                case "GetFileChunkNCompress":
+                    Add(oReply, "GetFileChunkNCompressResult", Convert.ToBase64String(FileChunk(Call["fileName"], int.Parse(Call["index"]))));
+                    return true;
+                case "GetListOfAutoloaderFilesWithVersions":
+                    // The files of AutoloaderFiles.txt, each with the MD5 of an application's copy ("" for none).
+                    string[] sFiles = Lines("AutoloaderFiles.txt");
+                    Add(oReply, "GetListOfAutoloaderFilesWithVersionsResult", "Success");
+                    AddList(oReply, "autoloaderFiles", sFiles);
+                    AddList(oReply, "autoloaderFileVersions", sFiles.Select(f => Applications().Select(a => ApplicationFolder(a) + f.Replace('\\', Path.DirectorySeparatorChar))
+                        .Where(File.Exists).Select(Hash).FirstOrDefault() ?? string.Empty));
+                    return true;
+                case "GetCurrentConfiguratorPKInformation":
+                    // No configurator nor product knowledge is served here.
+                    Add(oReply, Call.Method + "Result", "Failed");
+                    return true;
+                case "CheckDatabaseUpdate":
+                case "CheckBrandedDatabaseUpdate":
+                case "CheckSqlToAccessUpdate":
+                    // No database tables are served here: the list of those to update comes back as it was sent, empty.
+                    string sList = Call.Method == "CheckSqlToAccessUpdate" ? "tablesStruct" : "missingResults";
+                    Add(oReply, Call.Method + "Result", "Success");
+                    Add(oReply, sList, Call[sList]);
+                    return true;
+                case "IsUserInternal":
+                    // The manufacturer's own users are its internal ones.
+                    XmlElement oInternal = User(Call["userID"]);
+                    Add(oReply, "IsUserInternalResult", oInternal == null ? "Failed" : "Success");
+                    Add(oReply, "isInternal", oInternal != null && oInternal.GetAttribute("Manufacturer") == "true" ? "true" : "false");
+                    return true;
+                case "GetReportingDBVersionAndPKVendors":
+                    // No reporting database nor PK vendors are served here.
+                    Add(oReply, "reportingReturnCode", "Failed");
+                    Add(oReply, "reportingVersion", "0");
+                    Add(oReply, "vendorReturnCode", "Failed");
+                    return true;
+                case "InsertAutoloaderServerSideRecords":
+                    WriteRemoteLog(Call.Method, Call.Arguments());
+                    return true;
+                default:
+                    return false;
+            }
+        }
+
+        private IEnumerable<XmlElement> Users()
+        {
+            return Elements("Users.xml", "User");
+        }
+
+        /// <summary>The user the call's userName and password name, null where they are wrong.</summary>
+        private XmlElement SignIn(SoapCall Call)
+        {
+            return Users().FirstOrDefault(u => u.GetAttribute("Name").Equals(Call["userName"], StringComparison.OrdinalIgnoreCase) && u.GetAttribute("Password") == Call["password"]);
+        }
+
+        private XmlElement User(string ID)
+        {
+            return Users().FirstOrDefault(u => SameGuid(u.GetAttribute("ID"), ID));
+        }
+
+        private static bool SameGuid(string A, string B)
+        {
+            Guid gA, gB;
+            return Guid.TryParse(A, out gA) && Guid.TryParse(B, out gB) && gA == gB;
+        }
+
+        private IEnumerable<XmlElement> Applications()
+        {
+            return Elements("Applications.xml", "Application");
+        }
+
+        /// <summary>The children of the data file's root, none where the file is missing.</summary>
+        private IEnumerable<XmlElement> Elements(string FileName, string Name)
+        {
+            string sFile = Path.Combine(m_sDataPath, FileName);
+            if (!File.Exists(sFile))
+                return new XmlElement[0];
+            XmlDocument oDoc = new XmlDocument();
+            oDoc.Load(sFile);
+            return oDoc.DocumentElement.SelectNodes(Name).Cast<XmlElement>();
+        }
+
+        /// <summary>An application's ID: the MD5 of its name.</summary>
+        private static Guid ApplicationID(XmlElement Application)
+        {
+            using (MD5 oMD5 = MD5.Create())
+                return new Guid(oMD5.ComputeHash(Encoding.UTF8.GetBytes(Application.GetAttribute("Name"))));
+        }
+
+        private string ApplicationFolder(XmlElement Application)
+        {
+            return Path.Combine(m_sDataPath, Application.GetAttribute("Name"));
+        }
+
+        /// <summary>
+        /// The applications as the Autoloader's ApplicationList reads them, each with the manifest of
+        /// its folder's files: name under the folder, MD5 (hex), size, chunks and compression.
+        /// </summary>
+        private string ApplicationsXml()
+        {
+            XmlDocument oDoc = new XmlDocument();
+            XmlElement oApplications = (XmlElement)oDoc.AppendChild(oDoc.CreateElement("Applications"));
+            foreach (XmlElement oApplication in Applications())
+            {
+                bool bZipped = oApplication.GetAttribute("Zipped") == bool.TrueString;
+                XmlDocument oManifest = new XmlDocument();
+                XmlElement oRoot = (XmlElement)oManifest.AppendChild(oManifest.CreateElement("ZALDETIAManifest"));
+                oRoot.SetAttribute("version", "1.0");
+                oRoot.SetAttribute("zipped", bZipped.ToString());
+                XmlElement oFiles = Add(oRoot, "Files", null);
+                string sFolder = ApplicationFolder(oApplication);
+                foreach (string sFile in Directory.Exists(sFolder) ? Directory.GetFiles(sFolder, "*", SearchOption.AllDirectories) : new string[0])
+                {
+                    long lSize = new FileInfo(sFile).Length;
+                    XmlElement oFile = Add(oFiles, "file", null);
+                    oFile.SetAttribute("name", sFile.Substring(sFolder.Length).Replace(Path.DirectorySeparatorChar, '\\'));
+                    oFile.SetAttribute("version", Hash(sFile));
+                    oFile.SetAttribute("filesize", lSize.ToString());
+                    oFile.SetAttribute("filechunk", Math.Max(1, (lSize + CHUNK_SIZE - 1) / CHUNK_SIZE).ToString());
+                    oFile.SetAttribute("zip", bZipped ? "2" : "0");
+                }
+
+                XmlElement oEntry = Add(oApplications, "application", null);
+                oEntry.SetAttribute("Version", "1");
+                foreach (string[] sField in new[] {
+                    new[] { "id", ApplicationID(oApplication).ToString() }, new[] { "name", oApplication.GetAttribute("Name") },
+                    new[] { "installname", oApplication.GetAttribute("InstallName") }, new[] { "basepath", "\\" + oApplication.GetAttribute("Name") },
+                    new[] { "manifestfile", oManifest.OuterXml }, new[] { "allusers", bool.TrueString } })
+                    Add(oEntry, sField[0], null).SetAttribute("Value", sField[1]);
+            }
+            return oDoc.OuterXml;
+        }
+
+        /// <summary>A file's MD5 in hex, as the Autoloader writes a file's version.</summary>
+        private static string Hash(string FileName)
+        {
+            using (MD5 oMD5 = MD5.Create())
+                return string.Concat(oMD5.ComputeHash(File.ReadAllBytes(FileName)).Select(b => b.ToString("x2")));
+        }
+
+        /// <summary>A child holding one &lt;string&gt; a value, as a string[] parameter.</summary>
+        private static void AddList(XmlElement Parent, string Name, IEnumerable<string> Values)
+        {
+            XmlElement oList = Add(Parent, Name, null);
+            foreach (string sValue in Values)
+                Add(oList, "string", sValue);
+        }
+
+        /// <summary>
+        /// Chunk index (from 1) of a file, "\application\name", or of two joined by "|" read as one;
+        /// GZip-compressed where the application is Zipped.
+        /// </summary>
+        private byte[] FileChunk(string FileName, int Index)
+        {
+            byte[] bData = FileName.Split('|').SelectMany(f => File.ReadAllBytes(Path.Combine(m_sDataPath, f.TrimStart('\\').Replace('\\', Path.DirectorySeparatorChar)))).ToArray();
+            int iOffset = (Index - 1) * CHUNK_SIZE;
+            byte[] bChunk = new byte[Math.Max(0, Math.Min(CHUNK_SIZE, bData.Length - iOffset))];
+            Array.Copy(bData, Math.Min(iOffset, bData.Length), bChunk, 0, bChunk.Length);
+            string sApplication = FileName.TrimStart('\\').Split('\\')[0];
+            if (!Applications().Any(a => a.GetAttribute("Name") == sApplication && a.GetAttribute("Zipped") == bool.TrueString))
+                return bChunk;
+            using (MemoryStream oCompressed = new MemoryStream())
+            {
+                using (GZipStream oZip = new GZipStream(oCompressed, CompressionMode.Compress))
+                    oZip.Write(bChunk, 0, bChunk.Length);
+                return oCompressed.ToArray();
+            }
+        }
+    }
+
+    /// <summary>A SOAP call (document/literal, wrapped) and the response element its answer fills.</summary>
+    internal sealed class SoapCall
+    {
+        public const string NAMESPACE = "http://tempuri.org/";
+        private const string ENVELOPE = "<?xml version=\"1.0\" encoding=\"utf-8\"?><soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Body>{0}</soap:Body></soap:Envelope>";
+
+        private readonly XmlElement m_oCall;
+        public readonly string Method;
+        public readonly string SessionID;
+        public readonly XmlElement Response;
+
+        public SoapCall(Stream Request)
+        {
+            XmlDocument oRequest = new XmlDocument();
+            oRequest.Load(Request);
+            m_oCall = (XmlElement)oRequest.SelectSingleNode("/*/*[local-name()='Body']/*");
+            Method = m_oCall.LocalName;
+            XmlNode oSession = oRequest.SelectSingleNode("/*/*[local-name()='Header']/*/*[local-name()='SessionID']");
+            SessionID = oSession == null ? null : oSession.InnerText;
+            XmlDocument oReply = new XmlDocument();
+            Response = (XmlElement)oReply.AppendChild(oReply.CreateElement(Method + "Response", NAMESPACE));
+        }
+
+        /// <summary>The text of a parameter, null where the call leaves it out.</summary>
+        public string this[string Name]
+        {
+            get { XmlElement oParameter = m_oCall[Name, NAMESPACE]; return oParameter == null ? null : oParameter.InnerText; }
+        }
+
+        /// <summary>The parameter element itself, for the complex types.</summary>
+        public XmlElement Parameter(string Name)
+        {
+            return m_oCall[Name, NAMESPACE];
+        }
+
+        /// <summary>The parameters as " name=value" pairs, for the log.</summary>
+        public string Arguments()
+        {
+            return string.Concat(m_oCall.ChildNodes.OfType<XmlElement>().Select(p => " " + p.LocalName + "=" + p.InnerText));
+        }
+
+        public string Envelope()
+        {
+            return string.Format(ENVELOPE, Response.OuterXml);
+        }
+
+        public static string Fault(string Message)
+        {
+            return string.Format(ENVELOPE, "<soap:Fault><faultcode>soap:Server</faultcode><faultstring>" + System.Security.SecurityElement.Escape(Message) + "</faultstring></soap:Fault>");
+        }
+    }
+}
