@@ -6,16 +6,10 @@ namespace ZALDETIA.AutoloaderLib
 {
     public partial class Encryption
     {
-        /// <summary>
-        /// The config files named prefix + ... + extension (e.g. AutoloaderIP.config,
-        /// AutoloaderIP2.config), in name order.
-        /// </summary>
+        /// <summary>The config files of one family, ordered as TormeVex.Security orders them.</summary>
         public static List<FileInfo> GetOrderedConfigFiles(FileInfo[] files, string prefix, string extension, bool localized)
         {
-            return files.Where(f => f.Name.StartsWith(prefix, System.StringComparison.OrdinalIgnoreCase)
-                                    && f.Name.EndsWith(extension, System.StringComparison.OrdinalIgnoreCase)
-                                    && f.Name.Length >= prefix.Length + extension.Length)
-                        .OrderBy(f => f.Name.Length).ThenBy(f => f.Name, System.StringComparer.OrdinalIgnoreCase).ToList();
+            return TormeVex.Security.Encryption.GetOrderedConfigFiles(files, prefix, extension, localized);
         }
 
         /// <summary>
