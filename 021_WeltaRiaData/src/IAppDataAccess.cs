@@ -307,8 +307,9 @@ namespace WeltaRia.Data
         /// <summary>
         /// Gets the transformation PKInfo for the Current Brand
         /// </summary>
+        /// <param name="cpDatabaseLocation">The local database file, or the server connection string, that holds it.</param>
         /// <returns>The transformation PKInfoInfo as a nested list for the Current Brand</returns>
-        TransformationPKInfoList GetTransformationPKInfo();
+        TransformationPKInfoList GetTransformationPKInfo(string cpDatabaseLocation);
 
         /// <summary>
         /// Gets the ProductFilterRuleVersion for the selected brand

@@ -52,7 +52,14 @@ namespace TormeVex
         UnAnswered = 3,
         Preferences = 4,
         GlobalChanges = 5,
-        Standard = 6
+        Standard = 6,
+        Default,
+        ConfigPreferences,
+        Initial,
+        None,
+        Developer,
+        Database,
+        Rule
     }
 
     /// <summary>
@@ -476,7 +483,9 @@ namespace TormeVex
         OleDb,
         SQLite,
         SQLCE,
-        SqlServer
+        SqlServer,
+        ODBC,
+        MySQL
     }
 
     public enum DealerClientType

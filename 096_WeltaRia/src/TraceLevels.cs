@@ -6,6 +6,7 @@ namespace WeltaRia
         /// Implicitly 0, so Low is the default.
         /// </summary>
         Low,
-        High
-	}
+        High,
+        Debug
+    }
 }

@@ -4,9 +4,6 @@ using TormeVex.ConfiguratorAndEditor;
 using TormeVex.ProductGroups;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia.Data.Cache;
-using WeltaRia.DataAccess;
-using WeltaRia.SqlServerLite;
-using ZALDETIA.TraceTool;
 using ZALDETIA.User;
 using System;
 using System.Collections;
@@ -14,13 +11,12 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
 using System.Text;
+using CommonLibrary = TormeVex;
 using IDbCommand = System.Data.IDbCommand;
 using IDataReader = System.Data.IDataReader;
 using IDataRecord = System.Data.IDataRecord;
 using CommandType = System.Data.CommandType;
 using DbType = System.Data.DbType;
-using Label = WeltaRia.DataAccess.Label;
-using TreeHierarchyHelper = WeltaRia.DataAccess.TreeHierarchyHelper;
 
 namespace WeltaRia.Data {
     internal partial class DataAccessStatic {
@@ -36,13 +32,13 @@ namespace WeltaRia.Data {
             string securityXML,
             OnDemandConnection connection,
             CommonLibrary.DataProviderType? localDataProviderType,
-            ParadigmPlus.DBSchemaVersions schemaVersion,
+            WeltaRia.DBSchemaVersions schemaVersion,
             ParadigmPlusAppConfig appConfig,
             LinkedObjectsForProductGroupsFlags usedProductGroupObjectFilterTypes,
             clsProductGroupsHelper productGroupHelper,
             Hashtable productGroups,
             ClientInfo client,
-            User.clsUser user,
+            clsUser user,
             WebConfiguratorContext currentContext,
             string businessSegmentCode,
             Int32 brandID,
@@ -539,7 +535,7 @@ namespace WeltaRia.Data {
             OnDemandConnection connection,
             CommonLibrary.DataProviderType? localDataProviderType,
             ClientInfo client,
-            User.clsUser user,
+            clsUser user,
             WebConfiguratorContext currentContext,
             DBSchemaVersions schemaVersion,
             FENMEROObjectCache cache,

@@ -1,9 +1,7 @@
 using TormeVex;
-using TormeVex.Caching;
 using TormeVex.CentralizedProductFiltering;
 using TormeVex.ProductGroups;
 using WeltaRia.Data.Cache;
-using WeltaRia.DataAccessInterface;
 using ZALDETIA.User;
 using System;
 using System.Collections;
@@ -239,7 +237,7 @@ namespace WeltaRia.Data
                                                  bool RemoteMode,
                                                  DBSchemaVersions dbSchema,
                                                  ClientInfo Client,
-                                                 User.clsUser user,
+                                                 clsUser user,
                                                  WebConfiguratorContext currentContext,
                                                  ref HashSet<int> lFilteredWindowsCache,
                                                  CentralizedProductFilterRuleSet cpfrSet,
@@ -313,7 +311,7 @@ namespace WeltaRia.Data
 
         internal static WindowSetImagesList GetWindowSetImages(int treeID, HashSet<int> restrictToWindowSetIDs, bool loadIcon, string securityXML,
             DataProviderType? localDataProviderType, OnDemandConnection connection, ParadigmPlusAppConfig appConfig, LinkedObjectsForProductGroupsFlags usedProductGroupObjectFilterTypes,
-            clsProductGroupsHelper productGroupHelper, Hashtable productGroups, ClientInfo client, User.clsUser user, WebConfiguratorContext currentContext, string businessSegmentCode,
+            clsProductGroupsHelper productGroupHelper, Hashtable productGroups, ClientInfo client, clsUser user, WebConfiguratorContext currentContext, string businessSegmentCode,
             int brandID, bool enableTranslator, Translator translator, DBSchemaVersions dbSchema, ref HashSet<int> filteredWindowsCache,
             CentralizedProductFilterRuleSet cpfrSet, FENMEROObjectCache cache, DataAccessCacheTimeToLiveSettings cacheSettings)
         {
@@ -512,7 +510,7 @@ namespace WeltaRia.Data
         }
 
         internal static void AddWindowSets(NormalTreeNode parent, HashSet<int> restrictToWindowSetIDs, ParadigmPlusAppConfig appConfig, LinkedObjectsForProductGroupsFlags usedProductGroupObjectFilterTypes,
-            int BrandID, clsProductGroupsHelper productGroupHelper, Hashtable productGroups, ClientInfo client, User.clsUser user, WebConfiguratorContext currentContext,
+            int BrandID, clsProductGroupsHelper productGroupHelper, Hashtable productGroups, ClientInfo client, clsUser user, WebConfiguratorContext currentContext,
             string businessSegmentCode, string securityXML, DataProviderType? localDataProviderType, OnDemandConnection connection,
             bool enableTranslator, Translator translator, DBSchemaVersions dbSchema, ref HashSet<int> filteredWindowsCache,
             CentralizedProductFilterRuleSet cpfrSet, FENMEROObjectCache cache, DataAccessCacheTimeToLiveSettings cacheSettings)

@@ -1,10 +1,8 @@
 using TormeVex;
 using TormeVex.CentralizedProductFiltering;
-using ZALDETIA.IASIClassFactory;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia.Data;
 using WeltaRia.Data.Cache;
-using PKError;
 using System;
 using System.Collections;
 using System.Collections.Generic;

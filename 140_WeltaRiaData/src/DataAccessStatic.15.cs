@@ -11,14 +11,8 @@ using System.Text;
 using System.Xml;
 using TormeVex;
 using TormeVex.ConfiguratorAndEditor;
-using TormeVex.DataAccess;
-using TormeVex.Delegates;
-using TormeVex.Math;
-using TormeVex.Misc;
 using TormeVex.Preferences;
 using TormeVex.Quotation;
-using TormeVex.Reporting;
-using TormeVex.SettingBag;
 using WeltaRia.Data;
 
 namespace WeltaRia.Data
@@ -261,7 +255,7 @@ namespace WeltaRia.Data
         // With no provider type, or with Access, the question id is sent as a Guid. Otherwise it
         // is sent as a 38-character fixed string, the length of a Guid's ToString() "D" form with
         // braces is 38, so the "D" form of 36 characters is padded.
-        if (!LocalDataProviderType.HasValue || LocalDataProviderType.Value == DataProviderType.MSAccess)
+        if (!LocalDataProviderType.HasValue || LocalDataProviderType.Value == DataProviderType.OleDb)
         {      // override for Jet
           paramQuestionID.DbType = DbType.Guid;
           paramQuestionID.Value = Question.QuestionID;
@@ -527,7 +521,7 @@ namespace WeltaRia.Data
                 // marked as answered by preferences.
                 switch (d.QuestionType)
                 {
-                  case QuestionTypes.Picklist:
+                  case QuestionTypes.PickList:
                     windowGroup.TrackDimensionChange(d, prefAnswer, AnsweredBy.ConfigPreferences);
                     WindowPrefsUsed++;
                     break;
@@ -569,7 +563,7 @@ namespace WeltaRia.Data
                 {
                   switch (d.QuestionType)
                   {
-                    case QuestionTypes.Picklist:
+                    case QuestionTypes.PickList:
                       wst.TrackDimensionChange(d, prefAnswer, AnsweredBy.ConfigPreferences);
                       WindowPrefsUsed++;
                       break;
@@ -661,7 +655,7 @@ namespace WeltaRia.Data
                       case QuestionTypes.Alphanumeric:
                         window.TrackQuestionChange(q, sValue, AnsweredBy.ConfigPreferences);
                         WindowPrefsUsed++; break;
-                      case QuestionTypes.Picklist:
+                      case QuestionTypes.PickList:
                         window.TrackQuestionChange(q, prefAnswer, AnsweredBy.ConfigPreferences);
                         WindowPrefsUsed++; break;
                     }

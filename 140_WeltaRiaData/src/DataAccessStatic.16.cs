@@ -6,9 +6,6 @@ using System.Text;
 using System.Linq;
 using TormeVex;
 using System.Data.SQLite;
-using WeltaRia.WindowClassLibrary;
-using PKError;
-using PKTraceTool;
 using WeltaRia;
 
 namespace WeltaRia.Data

@@ -7,6 +7,7 @@ using System.Data.SqlClient;
 using System.Data.SqlServerCe;
 using System.Linq;
 using System.Text;
+using CommonLibrary = TormeVex;
 
 namespace WeltaRia.Data
 {

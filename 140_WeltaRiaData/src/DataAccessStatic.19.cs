@@ -8,7 +8,6 @@ using TormeVex;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia.Data.Cache;
 using WeltaRia.DoorModels;
-using WeltaRia.QueryResults;
 using ZALDETIA.User;
 
 using IDbConnection = System.Data.IDbConnection;

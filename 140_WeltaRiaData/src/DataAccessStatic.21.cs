@@ -1,6 +1,5 @@
 using TormeVex;
 using TormeVex.CentralizedProductFiltering;
-using TormeVex.Logging;
 using TormeVex.ProductGroups;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia.Data.Cache;

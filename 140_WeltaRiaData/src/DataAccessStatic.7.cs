@@ -2,8 +2,6 @@ using System;
 using System.Collections;
 using WeltaRia;
 using TormeVex;
-using ZALDETIA.Interface.Base;
-using ZALDETIA.WindowClassLibrary;
 using TormeVex.ProductGroups;
 using System.Collections.Generic;
 using System.Data;
@@ -62,7 +60,7 @@ namespace WeltaRia.Data
 
             // SQL CE gets flat joins without NOLOCK hints. The other providers use the nested join
             // form, with hints only in remote mode.
-            if (LocalDataProviderType != null && LocalDataProviderType.Value == DataProviderType.SqlCe)
+            if (LocalDataProviderType != null && LocalDataProviderType.Value == DataProviderType.SQLCE)
             {
                 s += "GrillePattern " +
                     "INNER JOIN GrillePatternToQuestion ON GrillePattern.GPI = GrillePatternToQuestion.GPI " +

@@ -73,7 +73,7 @@ namespace WeltaRia.Data
             sTemp = sTemp + " FROM ";
             // SQLite gets flat inner joins and no table hints. The other provider gets nested
             // joins, and NOLOCK only in remote mode.
-            if (LocalDataProviderType.HasValue && LocalDataProviderType == DataProviderType.Sqlite)
+            if (LocalDataProviderType.HasValue && LocalDataProviderType == DataProviderType.SQLite)
             {
                 sTemp = sTemp + "GrilleApp " +
                         "INNER JOIN GrilleAppToQuestion ON GrilleApp.GAI = GrilleAppToQuestion.GAI " +
@@ -126,7 +126,7 @@ namespace WeltaRia.Data
 
                         // Filter the question according to GrilleAppQuestion product group.
                         // -----------------------------------------------------------------
-                        ObjectFilterType = FilteringTypes.none;
+                        ObjectFilterType = FilteringTypes.None;
                         Question.ActiveProductGroup = null;
                         if (bActiveGrilleStyleQuestionProductGroups)
                         {
@@ -139,7 +139,7 @@ namespace WeltaRia.Data
 
                         // Filter the question according to GrilleAppQuestion CPF product group.
                         // -----------------------------------------------------------------
-                        if (bActiveGrilleAppQuestionProductGroups && ObjectFilterType == FilteringTypes.none)
+                        if (bActiveGrilleAppQuestionProductGroups && ObjectFilterType == FilteringTypes.None)
                         {
                             oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleAppQuestion, Question.QuestionID);
                             ObjectFilterType = ProductGroupHelper.GetObjectFilterType(ProductGroups, oProductGroupKey, ClientID, BusinessSegmentCode, Question);
@@ -149,7 +149,7 @@ namespace WeltaRia.Data
                         // CaseSenstive, and it overwrites any result from the two product-group
                         // checks above. The rule set has the last word for the question's filter
                         // type.
-                        if ((GrilleFilterType == FilteringTypes.none ||  GrilleFilterType == FilteringTypes.CaseSenstive) && bActiveGrilleStyleQuestionCPFRules)
+                        if ((GrilleFilterType == FilteringTypes.None ||  GrilleFilterType == FilteringTypes.CaseSenstive) && bActiveGrilleStyleQuestionCPFRules)
                         {
                             oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleAppQuestion, (Guid?)Question.QuestionID, (Guid?)null, (int?)null, (int?)null);
                             ObjectFilterType = cpfRuleSets.DetermineObjectRuleFilterType(oProductGroupKey);
@@ -397,7 +397,7 @@ namespace WeltaRia.Data
 
                                 // Filter the answer according to answer product group.
                                 // -----------------------------------------------------
-                                ObjectFilterType = FilteringTypes.none;
+                                ObjectFilterType = FilteringTypes.None;
                                 Answer.ActiveProductGroup = null;
                                 if (bActiveGrilleStyleAnswerProductGroups)
                                 {
@@ -408,7 +408,7 @@ namespace WeltaRia.Data
                                 // The answer-level product group is consulted only when the
                                 // style-level answer lookup produced none, mirroring the question
                                 // logic.
-                                if ( bActiveGrilleStyleAnswerCPFRules && (ObjectFilterType == FilteringTypes.none))
+                                if ( bActiveGrilleStyleAnswerCPFRules && (ObjectFilterType == FilteringTypes.None))
                                 {
                                     oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleAppAnswer, Answer.ID);
                                     ObjectFilterType = ProductGroupHelper.GetObjectFilterType(ProductGroups, oProductGroupKey, ClientID, BusinessSegmentCode, Answer);
@@ -418,7 +418,7 @@ namespace WeltaRia.Data
                                 // CaseSenstive, so the question's result decides whether the
                                 // answer rules are consulted at all. When it runs, it replaces the
                                 // product-group result computed just above.
-                                if ((Question.FilterType == FilteringTypes.none || Question.FilterType == FilteringTypes.CaseSenstive) && bActiveGrilleStyleQuestionAnswerCPFRules)
+                                if ((Question.FilterType == FilteringTypes.None || Question.FilterType == FilteringTypes.CaseSenstive) && bActiveGrilleStyleQuestionAnswerCPFRules)
                                 {
                                     oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleAppQuestionAnswer, (Guid?)Question.QuestionID, (Guid?)Answer.ID, (int?)null, (int?)null);
                                     ObjectFilterType = cpfRuleSets.DetermineObjectRuleFilterType(oProductGroupKey);

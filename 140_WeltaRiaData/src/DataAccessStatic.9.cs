@@ -4,10 +4,6 @@ using System.Text;
 using System.Data;
 
 using TormeVex;
-using WeltaRia.DataAccessInterface;
-using WeltaRia.DataAccessInterface.Navigation;
-using WeltaRia.DataAccessInterface.Settings;
-using WeltaRia.InterfaceClasses;
 using ZALDETIA.LocalDataAccess;
 
 namespace WeltaRia.Data

@@ -8,6 +8,7 @@ using System.Data;
 using System.Data.SQLite;
 using System.IO;
 using System.Reflection;
+using CommonLibrary = TormeVex;
 
 #endregion
 
@@ -50,7 +51,7 @@ namespace WeltaRia.Data
                                         windowGroup.TrackDimensionChange(wsDim, dimensionSingleValue, AnsweredBy.Preferences);
                                         WindowPrefsUsed++;
                                         break;
-                                    case QuestionTypes.Textbox:
+                                    case QuestionTypes.TextBox:
                                     case QuestionTypes.YesNo:
                                         windowGroup.TrackDimensionChange(wsDim, dimensionAnswer, AnsweredBy.Preferences);
                                         WindowPrefsUsed++;
@@ -89,7 +90,7 @@ namespace WeltaRia.Data
                                             ws.TrackDimensionChange(wsDim, singleValue, AnsweredBy.Preferences);
                                             WindowPrefsUsed++;
                                             break;
-                                        case QuestionTypes.Textbox:
+                                        case QuestionTypes.TextBox:
                                         case QuestionTypes.YesNo:
                                             ws.TrackDimensionChange(wsDim, qAnswer, AnsweredBy.Preferences);
                                             WindowPrefsUsed++;
@@ -318,7 +319,7 @@ namespace WeltaRia.Data
                                             oMWG.WrappingDLL.TrackQuestionChange(q, qAnswerValue, AnsweredBy.Preferences);
                                             WrapPrefsUsed++;
                                             break;
-                                        case QuestionTypes.Textbox:
+                                        case QuestionTypes.TextBox:
                                         case QuestionTypes.YesNo:
                                             oMWG.WrappingDLL.TrackQuestionChange(q, qAnswer, AnsweredBy.Preferences);
                                             WrapPrefsUsed++;

@@ -1,9 +1,9 @@
-using TormeVex.Extensions;
 using System;
 using System.Collections.Generic;
 using System.Data;
 using System.Globalization;
 using System.Text;
+using CommonLibrary = TormeVex;
 
 namespace WeltaRia.Data
 {

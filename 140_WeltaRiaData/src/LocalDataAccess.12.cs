@@ -12,16 +12,10 @@ using System.Threading;
 using TormeVex;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia;
-using WeltaRia.Data.Properties;
-using PerfFoamer;
 using RaptorDB;
 
-using RDColumn = System.Collections.Generic.List<RaptorDB.DataType>;
-using RDIndices = RaptorDB.SafeDictionary<object, int>;
 using RDIndexArray = System.Collections.Generic.List<object>;
-using RDTable = RaptorDB.SafeDictionary<string, object>;
 
-using PKError = WeltaRia.Errors.PKError;
 
 
 namespace WeltaRia.Data
@@ -800,7 +794,7 @@ namespace WeltaRia.Data
 
             sSQL += FieldName + " FROM " + TableName + " WHERE " + FilterField + " = " + Criteria;
 
-            if (m_ProviderType == DataProviderType.SqlServerCe)
+            if (m_ProviderType == DataProviderType.SQLCE)
             {
                 sSQL += " LIMIT 1";
             }

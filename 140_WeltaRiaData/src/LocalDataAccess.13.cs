@@ -11,13 +11,10 @@ using System.Linq;
 using System.Data.Common;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia.Data.Cache;
-using WeltaRia.Data.Exceptions;
 using RaptorDB;
 using System.IO;
 using System.Threading;
 using TormeVex.TerminalServer;
-using WeltaRia.Data.DB;
-using WeltaRia.Data.Questions.Services;
 
 namespace WeltaRia.Data
 {
@@ -38,7 +35,7 @@ namespace WeltaRia.Data
             #region Statement
 
             string sSQL = null;
-            if (m_ProviderType == DataProviderType.SqlCe)
+            if (m_ProviderType == DataProviderType.SQLCE)
             {
                 // The ORDER BY scores each row by how many of the five keys it matches exactly
                 // instead of by NULL wildcard. For example, a row with Series and Shape set scores
@@ -737,7 +734,7 @@ namespace WeltaRia.Data
                 // neither, so only the first row read is used.
                 if (m_ProviderType == DataProviderType.OleDb) oBuilder.Append("TOP 1 ");
                 oBuilder.Append("* FROM WindowDimensionGroups");
-                if (m_ProviderType == DataProviderType.SqlCe) oBuilder.Append(" LIMIT 1");
+                if (m_ProviderType == DataProviderType.SQLCE) oBuilder.Append(" LIMIT 1");
                 using (IDbCommand oCommand = DBFactory.GetCommand(m_ProviderType, oBuilder.ToString(), pplusConn))
                 {
                     try
@@ -791,7 +788,7 @@ namespace WeltaRia.Data
                 oBuilder.Append("SELECT ");
                 if (m_ProviderType == DataProviderType.OleDb) oBuilder.Append("TOP 1 ");
                 oBuilder.Append("* FROM WrappingQAGroups");
-                if (m_ProviderType == DataProviderType.SqlCe) oBuilder.Append(" LIMIT 1");
+                if (m_ProviderType == DataProviderType.SQLCE) oBuilder.Append(" LIMIT 1");
                 using (IDbCommand oCommand = DBFactory.GetCommand(m_ProviderType, oBuilder.ToString(), pplusConn))
                 {
                     try

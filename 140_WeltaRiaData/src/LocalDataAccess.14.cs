@@ -8,11 +8,7 @@ using System.Text;
 using System.Xml.Serialization;
 
 using TormeVex;
-using TormeVex.Translation;
 using TormeVex.NameValue;
-using ZALDETIA.DataAccessInterface;
-using ZALDETIA.ASICStatsDataAccessInterface;
-using WeltaRiaDataAccessInterface;
 using ZALDETIA.LocalDataAccess;
 
 namespace WeltaRia.Data {

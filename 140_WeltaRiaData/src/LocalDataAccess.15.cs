@@ -12,6 +12,7 @@ using System.Runtime.Caching;
 using TormeVex;
 using TormeVex.Brands;
 using ZALDETIA.LocalDataAccess;
+using CommonLibrary = TormeVex;
 
 namespace WeltaRia.Data
 {
@@ -225,7 +226,7 @@ namespace WeltaRia.Data
             get
             {
                 SQLConnectionType retVal;
-                if (m_ProviderType == DataProviderType.OLEDB)
+                if (m_ProviderType == DataProviderType.OleDb)
                 {
                     retVal = SQLConnectionType.OLEDB;
                 }
@@ -249,7 +250,7 @@ namespace WeltaRia.Data
         public IDbConnection CreateConnectionObject()
         {
             IDbConnection connection = null;
-            if (m_ProviderType == DataProviderType.OLEDB)
+            if (m_ProviderType == DataProviderType.OleDb)
             {
                 connection = new OleDbConnection();
             }
@@ -274,7 +275,7 @@ namespace WeltaRia.Data
         public IDbDataAdapter CreateDataAdapterObject()
         {
             IDbDataAdapter adapter = null;
-            if (m_ProviderType == DataProviderType.OLEDB)
+            if (m_ProviderType == DataProviderType.OleDb)
             {
                 adapter = new OleDbDataAdapter();
             }
@@ -1102,9 +1103,6 @@ namespace WeltaRia.Data
 
     #region Fetching AB Test Active State
 
-        //Create Delegates for ABTesting
-        public delegate bool IsTestCodeActiveHandler(object evalutatorState, string code);
-        public delegate bool IsActionCodeActiveHandler(object evalutatorState, string code);
 
         private object ABTestingEvalutatorState { get; set; }
         private IsTestCodeActiveHandler ABTestingTestCodeHandler { get; set; }

@@ -7,15 +7,8 @@ using System.Data; // Required for IDbConnection interface.
 using System.Xml; // for XmlDocument
 using System.Security;
 using WeltaRia;  // for ComponentCategory
-using WeltaRia.DataAccessInterface;
-using WeltaRia.Paint;
-using WeltaRia.ReferenceGrilleApp.Validation;
 using WeltaRia.Data.Cache;
 using TormeVex;
-using WeltaRia.StockUnits;
-using WeltaRia.StockUnits.DataTransferObjects;
-using WeltaRia.DataAccess.RetailSourceAdapters;
-using WeltaRia.CoreFunctionality;
 
 namespace WeltaRia.Data
 {

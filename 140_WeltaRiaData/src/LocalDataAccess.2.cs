@@ -274,7 +274,7 @@ namespace WeltaRia.Data
 								DataAccessStatic.WritePKCacheError(item, ex, m_oAppConfig);
 							}
 							break;
-						case PKDLLTypes.Wrapping:
+						case PKDLLTypes.Wrap:
 							try
 							{
 									// The wrapping cached here is the WrappingDLL of the mull

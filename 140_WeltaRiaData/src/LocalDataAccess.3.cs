@@ -5,7 +5,6 @@ namespace WeltaRia.Data
     using System.Collections.Generic;
     using System.Data.Common;
     using System.Data.SqlClient;
-    using TormeVex.DataMigration;
     using ZALDETIA.User;
     using System;
     using System.Collections;

@@ -7,6 +7,7 @@ using System.Data;
 using TormeVex;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia;
+using CommonLibrary = TormeVex;
 
 namespace WeltaRia.Data {
 	/// <summary>
@@ -772,11 +773,11 @@ namespace WeltaRia.Data {
 			bool cannotUse = true;
 			string select = "SELECT ";
 			// MsSql
-			if (m_ProviderType == DataProviderType.MsSqlServer) {
+			if (m_ProviderType == DataProviderType.SqlServer) {
 				select += "TOP 1 ";
 			}
 			select += "DimensionID From Dimensions";
-			if (m_ProviderType == DataProviderType.SqLite) {
+			if (m_ProviderType == DataProviderType.SQLite) {
 				select += " LIMIT 1";
 			}
 			using (System.Data.Common.DbCommand oCommand = DBFactory.GetCommand(m_ProviderType, select, pplusConn)) {

@@ -4,9 +4,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.Linq;
 using TormeVex;
-using WeltaRia.Cache;
-using WeltaRia.DataAccessInterface.ExtensionMethods;
-using ZALDETIA.User.BLL.ProductFilter;
 
 namespace WeltaRia.Data
 {
@@ -257,7 +254,7 @@ namespace WeltaRia.Data
                     var cachedObjectType = oPKData.WindowSetCacheClass[WSID];
                     retval = cachedObjectType.Clone(this);
                     FillWindowSetProperties(retval);
-                    DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.Windowset, WSID.ToString(), true, cachedObjectType, m_oAppConfig, CreatingPKCache, m_iCurrentBrandID, m_oPKDataCache.PKCacheUsedExclusions);
+                    DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.WindowSet, WSID.ToString(), true, cachedObjectType, m_oAppConfig, CreatingPKCache, m_iCurrentBrandID, m_oPKDataCache.PKCacheUsedExclusions);
                 }
                 else
                 {
@@ -360,7 +357,7 @@ namespace WeltaRia.Data
                                 //If its not Null, then we can log a cache miss, otherwise PKDLL hasn't started yet
                                 if (oPKData != null)
                                 {
-                                    DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.Windowset, WSID.ToString(), false, retval, m_oAppConfig, CreatingPKCache, m_iCurrentBrandID, m_oPKDataCache.PKCacheUsedExclusions);
+                                    DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.WindowSet, WSID.ToString(), false, retval, m_oAppConfig, CreatingPKCache, m_iCurrentBrandID, m_oPKDataCache.PKCacheUsedExclusions);
                                 }
 
                                 retval.DisplayName = DataAccessStatic.Translate(tempDispName, TranslationTables.Windowset, retval.WSID.ToString(), "DispName", m_bEnableTranslator, m_oTranslator);

@@ -259,7 +259,7 @@ namespace WeltaRia.Data
                     // Float dimensions are bound as parameters, except on MySQL. Otherwise they
                     // are inlined as text in the "r" round-trip format with the invariant culture,
                     // so the decimal separator is always '.' and 0.1f is written as 0.1.
-                    bool bParam = (Width is float && m_ProviderType != DataProviderType.MySql);
+                    bool bParam = (Width is float && m_ProviderType != DataProviderType.MySQL);
 
                     string strDim1 = bParam ? "?" : Convert.ToSingle(Width).ToString("r", System.Globalization.CultureInfo.InvariantCulture);
                     string strDim2 = bParam ? "?" : Convert.ToSingle(Height).ToString("r", System.Globalization.CultureInfo.InvariantCulture);
@@ -308,7 +308,7 @@ namespace WeltaRia.Data
                         strSQL += "order by TotalWidthAndHeight ASC";
                     }
 
-                    if (m_ProviderType == DataProviderType.MySql)
+                    if (m_ProviderType == DataProviderType.MySQL)
                     {
                         strSQL += " LIMIT 1";   // Only return the closest match
                     }

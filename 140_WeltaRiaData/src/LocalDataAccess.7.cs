@@ -1,16 +1,10 @@
 namespace WeltaRia.Data
 {
     using TormeVex;
+    using WeltaRia.Grille;
     using TormeVex.ProductGroups;
     using ZALDETIA.LocalDataAccess;
     using WeltaRia;
-    using WeltaRia.Remoting;
-    using WeltaRia.RemotingInterfaces;
-    using WeltaRia.XML;
-    using WeltaRia.XML.XSD;
-    using ZALDETIA.UOM;
-    using ZALDETIA.WindowClassLibrary;
-    using ZALDETIA.XML;
     using System;
     using System.Collections;
     using System.Data;

@@ -202,7 +202,7 @@ namespace WeltaRia.Data
                     mwgMWG.WrappingDLL = pcd.WrappingCacheClass[WrapID].Clone(this);
 
                     UsedCached = true;
-                    DataAccessStatic.LogPKCacheHitOrMiss(TormeVex.PKDLLTypes.Wrapping, WrapID.ToString(), true, mwgMWG.WrappingDLL,
+                    DataAccessStatic.LogPKCacheHitOrMiss(TormeVex.PKDLLTypes.Wrap, WrapID.ToString(), true, mwgMWG.WrappingDLL,
                         m_oAppConfig, this.CreatingPKCache, m_iCurrentBrandID, m_oPKDataCache.PKCacheUsedExclusions);
                 }
                 else
@@ -211,7 +211,7 @@ namespace WeltaRia.Data
 
                     if (pcd != null)
                     {
-                        DataAccessStatic.LogPKCacheHitOrMiss(TormeVex.PKDLLTypes.Wrapping, WrapID.ToString(), false, mwgMWG.WrappingDLL,
+                        DataAccessStatic.LogPKCacheHitOrMiss(TormeVex.PKDLLTypes.Wrap, WrapID.ToString(), false, mwgMWG.WrappingDLL,
                             m_oAppConfig, this.CreatingPKCache, m_iCurrentBrandID, m_oPKDataCache.PKCacheUsedExclusions);
                     }
                 }

@@ -10,16 +10,15 @@ using ZALDETIA.StockUnitDataAccess;
 using TormeVex;
 using TormeVex.CentralizedProductFiltering;
 using TormeVex.ProductGroups;
-using TormeVex.Web;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia;
 using WeltaRia.Data;
 using WeltaRia.Data.Cache;
-using ZALDETIA.SimulatedMeasureSupport;
 using TormeVex.Brands;
 using TormeVex.Security;
 using RaptorDB;
 using System.Data.Common;
+using CommonLibrary = TormeVex;
 using Expr = System.Linq.Expressions;
 
 
@@ -578,7 +577,7 @@ namespace WeltaRia.Data
             , CommonLibrary.Preferences.clsPreferencesList preferences
             , string BrabeRenDB, string SecurityXML
             , IASIClassFactory oClassFactory
-            , User.clsUser UserObject
+            , ZALDETIA.User.clsUser UserObject
             , TormeVex.ClientInfo clientinfo
             , TormeVex.ParadigmPerformanceList paradigmPerformanceList
             , WeltaRia.PKDataMethods PKDataMethod
@@ -615,7 +614,7 @@ namespace WeltaRia.Data
                 // selects MDB, and every other extension is opened as SQLite.
                 if (mdbFileInfo.Extension.ToUpper() == ".MDB")
                 {
-                    this.m_ProviderType = DataProviderType.MDB;
+                    this.m_ProviderType = DataProviderType.OleDb;
                 }
                 else
                 {
@@ -884,7 +883,7 @@ namespace WeltaRia.Data
         public bool CreatingPKCache { get; set; }
 
         private IASIClassFactory moClassFactory;
-        private User.clsUser oUser;
+        private ZALDETIA.User.clsUser oUser;
 
         #region Pricing Engine Cache Members
         private Dictionary<string, string> m_oDimAttrBestFitCache;
@@ -1002,7 +1001,7 @@ namespace WeltaRia.Data
         {
             switch (m_ProviderType)
             {
-                case DataProviderType.MDB:
+                case DataProviderType.OleDb:
                     return "<DB_PASSWORD>";
                 case DataProviderType.SQLite:
                     return GetLocalDBPasswordForSQLLite(dbPath);

@@ -7,16 +7,8 @@ using System.Security.Principal;
 using System.IO.Compression;
 
 using TormeVex;
-using TormeVex.WCF;
-using TormeVex.WCF.Client;
 using TormeVex.Scheduling;
-using TormeVex.Scheduling.LookAheadSchedule;
 using WeltaRia;
-using WeltaRia.AppConfig;
-using WeltaRia.Data.StockUnit;
-using DataAccessInterface;
-using IStockUnitDataAccess;
-using WeltaRia.SecurityContext;
 
 namespace WeltaRia.Data
 {

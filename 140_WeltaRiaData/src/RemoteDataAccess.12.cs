@@ -6,7 +6,6 @@ using System.Data;
 using System.Data.SqlTypes;
 
 using WeltaRia;
-using ZALDETIA.DataServices;
 using TormeVex.Scheduling;
 
 namespace WeltaRia.Data

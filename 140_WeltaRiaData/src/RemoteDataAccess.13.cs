@@ -6,6 +6,7 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Linq;
 using System.Text;
+using CommonLibrary = TormeVex;
 
 namespace WeltaRia.Data
 {

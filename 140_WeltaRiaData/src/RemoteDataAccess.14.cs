@@ -12,7 +12,6 @@ using System.Data;
 using System.Data.SqlServerCe;
 using TormeVex;
 using TormeVex.ProductGroups;
-using Paradigm.Contract.Entity;
 using WeltaRia;
 
 namespace WeltaRia.Data

@@ -15,7 +15,6 @@ using TormeVex.CentralizedProductFiltering;
 using TormeVex.NameValue;
 using TormeVex.ProductGroups;
 using WeltaRia;
-using WeltaRia.AttributeQARelationshipClasses;
 using ZALDETIA.StockUnitDataAccess;
 
 namespace WeltaRia.Data

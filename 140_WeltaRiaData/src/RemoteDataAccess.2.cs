@@ -7,16 +7,12 @@ using System.Globalization;
 using System.Linq;
 using System.Runtime.Caching;
 
-using ZALDETIA.Security;
 using TormeVex;
 using TormeVex.Security;
 using TormeVex.Brands;
 using TormeVex.Preferences;
-using ZALDETIA.Data;
-using ZALDETIA.DataFramework;
 using ZALDETIA.User;
 using TormeVex.ProductGroups;
-using ZALDETIA.Services;
 using TormeVex.CentralizedProductFiltering;
 
 namespace WeltaRia.Data
@@ -205,7 +201,7 @@ namespace WeltaRia.Data
                     switch (info.PKDLLType)
                     {
                         // GRILLE A
-                        case PKDLLTypes.PKDLL_GrilleApp:
+                        case PKDLLTypes.GrilleApp:
 
                             try
                             {
@@ -235,7 +231,7 @@ namespace WeltaRia.Data
                             break;
 
                         // GRILLE P
-                        case PKDLLTypes.PKDLL_GrillePattern:
+                        case PKDLLTypes.GrillePattern:
                             try
                             {
                                 if (cache.GrillePatternLimit == 0 || cache.BrandCache[info.BrandID].GrillePatternCacheClass.ContainsKey(info.ID))
@@ -257,7 +253,7 @@ namespace WeltaRia.Data
                             break;
 
                         // WINDOW
-                        case PKDLLTypes.PKDLL_Window:
+                        case PKDLLTypes.Window:
                             try
                             {
                                 if (cache.WindowLimit == 0 || cache.BrandCache[info.BrandID].WindowCacheClass.ContainsKey(info.ID))
@@ -282,7 +278,7 @@ namespace WeltaRia.Data
                             break;
 
                         // WINDOW SETS
-                        case PKDLLTypes.PKDLL_Windowset:
+                        case PKDLLTypes.WindowSet:
                             try
                             {
                                 // Windowsets and wrappings have no limit check. They are always
@@ -298,7 +294,7 @@ namespace WeltaRia.Data
                             break;
 
                         // WRAPPING
-                        case PKDLLTypes.PKDLL_Wrapping:
+                        case PKDLLTypes.Wrap:
                             try
                             {
                                 // Only the WrappingDLL of the loaded mull window group is cached,
@@ -314,7 +310,7 @@ namespace WeltaRia.Data
                             break;
 
                         // PK LIBRARY
-                        case PKDLLTypes.PKDLL_PKLibrary:
+                        case PKDLLTypes.PKLibrary:
                             try
                             {
                                 // Unlike the grille and window cases, an ID already in the cache

@@ -2,15 +2,11 @@ namespace WeltaRia.Data
 {
     #region Using Statements
 
-    using ZALDETIA.CachingServices;
     using TormeVex;
     using TormeVex.NameValue;
     using TormeVex.Preferences;
     using WeltaRia;
     using WeltaRia.Data.Cache;
-    using WeltaRia.Data.Interfaces;
-    using WeltaRia.Data.Services;
-    using ZALDETIA.TimerManager.Interface;
     using ZALDETIA.User;
     using System;
     using System.Collections;

@@ -1,4 +1,5 @@
 using System;
+using WeltaRia.Grille;
 using System.Collections;
 using System.Data;
 using System.Data.SqlClient;
@@ -6,12 +7,9 @@ using WeltaRia.Data;
 using WeltaRia.Data.Cache;
 using TormeVex.CentralizedProductFiltering;
 using WeltaRia;
-using TormeVex.Data.Risk;
 using TormeVex;
 using System.Linq;
-using TormeVex.Dto;
 using System.Collections.Generic;
-using TormeVex.Performance;
 
 namespace WeltaRia.Data
 {

@@ -8,12 +8,6 @@ using TormeVex;
 using WeltaRia.Data.Cache;
 using System.Globalization;
 using TormeVex.Brands;
-using WeltaRia.Data.Facade;
-using WeltaRia.Interface;
-using ZALDETIA.AttributeGroupService;
-using ZALDETIA.ProductDataService;
-using ZALDETIA.ProductService;
-using WeltaRia.DataAccessInterface;
 using System.Text.RegularExpressions;
 
 namespace WeltaRia.Data

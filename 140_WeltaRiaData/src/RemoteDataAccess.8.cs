@@ -5,7 +5,6 @@ using WeltaRia;
 using TormeVex;
 using TormeVex.ProductGroups;
 using TormeVex.CentralizedProductFiltering;
-using TormeVex.InfoLink;
 
 namespace WeltaRia.Data
 {

@@ -18,6 +18,7 @@ using ZALDETIA.StockUnitDataAccess;
 using WeltaRia.Data.Cache;
 using System.Runtime.Caching;
 using System.Collections.Concurrent;
+using CommonLibrary = TormeVex;
 
 namespace WeltaRia.Data
 {

@@ -8,11 +8,8 @@ using System;
 using System.Data.SqlClient;
 using WeltaRia;
 using TormeVex;
-using WeltaRia.Integration.WebService;
-using TormeVex.CentralizedDataAccess;
 using TormeVex.ProductGroups;
 using System.Data;
-using MPD = ZALDETIA.Marketing.MasterPlanningDatabase;
 
 #endregion
 
@@ -21,11 +18,6 @@ namespace WeltaRia.Data
 	public partial class RemoteDataAccess : IAppDataAccess
 	{
 
-		/// <summary>
-		/// Window set IDs hidden by the current user's product filters, built on the first call to
-		/// GetFilteredWindowSetIDs and reused after that.
-		/// </summary>
-		private HashSet<int> m_FilteredWindowSetsCache;
 
 		#region IDataAccess Members
 

@@ -6,7 +6,6 @@ using System.Reflection;
 using TormeVex;
 using TormeVex.Brands;
 using ZALDETIA.ApplicationConfiguration;
-using IASIClassFactory;
 
 namespace WeltaRia
 {
@@ -15,7 +14,7 @@ namespace WeltaRia
     /// and optionally serves them from a prebuilt PKDataCache. Only VB.NET-compiled packages are
     /// supported; every other compiled type throws NotSupportedException.
     /// </summary>
-    public class TelvoTia : IASIClassFactory.IASIClassFactory, ICloneable
+    public class TelvoTia : IASIClassFactory, ICloneable
     {
         #region " Private data members "
         bool mbDebug;

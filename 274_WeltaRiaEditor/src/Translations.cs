@@ -5,8 +5,9 @@ using System.Data;
 using System.Data.SqlClient;
 using TormeVex;
 using WeltaRia;
+using CommonLibrary = TormeVex;
 
-namespace WeltaRiaEditor
+namespace WeltaRia
 {
     /// <summary>
     /// This class contains the methods which manage the translations for a Parameters file

@@ -1,6 +1,6 @@
 using System;
 
-namespace IASIClassFactory
+namespace WeltaRia
 {
     /// <summary>
     /// Creates the script objects of the product knowledge (PK) DLLs by type name: "window",

@@ -13,6 +13,8 @@ namespace TormeVex
         ParadigmPlusParts = 8,
         Inventory = 16,
         Catalog = 32,
-        CertifiedModCodes = 64
+        CertifiedModCodes = 64,
+        HasFlag,
+        SQLToAccessDB
     }
 }

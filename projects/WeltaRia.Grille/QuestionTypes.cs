@@ -7,6 +7,10 @@ namespace WeltaRia
         Numeric,
         TextBox,
         Generic,
-        Wall
+        Wall,
+        Alphanumeric,
+        SingleList,
+        MultiList,
+        YesNo
     }
 }

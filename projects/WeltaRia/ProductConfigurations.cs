@@ -4,6 +4,9 @@ namespace WeltaRia
     public enum ProductConfigurations
     {
         Standard,
-        NotApplicable
+        NotApplicable,
+        None,
+        Count,
+        Contains
     }
 }

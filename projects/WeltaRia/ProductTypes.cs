@@ -3,6 +3,8 @@ namespace WeltaRia
     /// <summary>The product type of a unit (the product database's numbering).</summary>
     public enum ProductTypes
     {
-        NotSpecified
+        NotSpecified,
+        None,
+        Count
     }
 }

@@ -170,6 +170,110 @@ namespace ZALDETIA.LocalDataAccess
             return GetCommand(ToBrandDatabaseType(providerType), sql, connection);
         }
 
+        public static DbCommand GetCommand(TormeVex.DataProviderType providerType)
+        {
+            return GetCommand(ToBrandDatabaseType(providerType));
+        }
+
+        public static DbParameter GetParameter(TormeVex.DataProviderType providerType)
+        {
+            return GetParameter(ToBrandDatabaseType(providerType));
+        }
+
+        public static DbParameter GetParameter(TormeVex.DataProviderType providerType, string name, object value)
+        {
+            return GetParameter(ToBrandDatabaseType(providerType), name, value);
+        }
+
+        public static DbDataAdapter GetDataAdapter(TormeVex.DataProviderType providerType, DbCommand selectCommand)
+        {
+            return GetDataAdapter(ToBrandDatabaseType(providerType), selectCommand);
+        }
+
+        public static DbCommandBuilder BuildCommand(TormeVex.DataProviderType providerType, DbDataAdapter adapter)
+        {
+            return BuildCommand(ToBrandDatabaseType(providerType), adapter);
+        }
+
+        /// <summary>
+        /// The connection string of a local database; a SQLite file may be given a page cache of
+        /// bufferSize pages when useBuffer is set.
+        /// </summary>
+        public static string GetConnectionString(TormeVex.DataProviderType providerType, string path, string dbPassword, bool useBuffer, int bufferSize)
+        {
+            string connectionString = GetConnectionString(providerType, path, dbPassword);
+            if (useBuffer && bufferSize > 0 && providerType == TormeVex.DataProviderType.SQLite)
+            {
+                connectionString += ";Cache Size=" + bufferSize;
+            }
+            return connectionString;
+        }
+
+        public static void AddParameterInt32(IDbCommand command, string name, int value)
+        {
+            AddParameter(command, name, DbType.Int32, value);
+        }
+
+        public static void AddParameterDate(IDbCommand command, string name, DateTime value)
+        {
+            AddParameter(command, name, DbType.DateTime, value);
+        }
+
+        /// <summary>A text parameter of at most size characters; with emptyAsNull an empty text is stored as NULL.</summary>
+        public static void AddParameterAnsiString(IDbCommand command, string name, string value, int size, bool emptyAsNull)
+        {
+            AddParameter(command, name, DbType.AnsiString, emptyAsNull && string.IsNullOrEmpty(value) ? (object)DBNull.Value : value ?? string.Empty).Size = size;
+        }
+
+        public static void AddParameterUnicodeString(IDbCommand command, string name, string value, int size, bool emptyAsNull)
+        {
+            AddParameter(command, name, DbType.String, emptyAsNull && string.IsNullOrEmpty(value) ? (object)DBNull.Value : value ?? string.Empty).Size = size;
+        }
+
+        /// <summary>A GUID parameter; SQLite files keep GUIDs as text (BinaryGUID=False), so there it is passed as text.</summary>
+        public static void AddParameterGuid(IDbCommand command, string name, Guid value, TormeVex.DataProviderType? providerType)
+        {
+            if (providerType == TormeVex.DataProviderType.SQLite)
+            {
+                AddParameter(command, name, DbType.String, value.ToString());
+            }
+            else
+            {
+                AddParameter(command, name, DbType.Guid, value);
+            }
+        }
+
+        private static IDbDataParameter AddParameter(IDbCommand command, string name, DbType type, object value)
+        {
+            IDbDataParameter parameter = command.CreateParameter();
+            parameter.ParameterName = name;
+            parameter.DbType = type;
+            parameter.Value = value;
+            command.Parameters.Add(parameter);
+            return parameter;
+        }
+
+        /// <summary>A GUID read from a row: a Guid, its text or its 16 bytes; NULL gives Guid.Empty.</summary>
+        public static Guid GetGUID(TormeVex.DataProviderType? providerType, object value)
+        {
+            if (value == null || value is DBNull)
+            {
+                return Guid.Empty;
+            }
+            if (value is Guid)
+            {
+                return (Guid)value;
+            }
+            byte[] bytes = value as byte[];
+            return bytes != null ? new Guid(bytes) : new Guid(value.ToString());
+        }
+
+        /// <summary>A GUID as a literal in the provider's SQL: ODBC escape syntax, else quoted text.</summary>
+        public static string GetGuidSyntax(TormeVex.DataProviderType providerType, Guid value)
+        {
+            return providerType == TormeVex.DataProviderType.ODBC ? "{guid {" + value + "}}" : "'" + value + "'";
+        }
+
         private static BrandDatabaseType ToBrandDatabaseType(TormeVex.DataProviderType providerType)
         {
             switch (providerType)

@@ -4,6 +4,28 @@ namespace TormeVex.ProductGroups
     public enum FilteringTypes
     {
         NotFiltered = 0,
-        FilteredBecauseOfProductGroupDates = 1
+        FilteredBecauseOfProductGroupDates = 1,
+        NoFiltering_GroupNotExpiredYet,
+        Display,
+        Hide,
+        Suppress,
+        InvalidType,
+        Product,
+        None,
+        Include,
+        ShowAsAvailable,
+        ShowAsHidden,
+        InProductGroupExcluded,
+        FilterTypeNoFilter,
+        FilterTypeAllow,
+        NoFiltering,
+        SuppressInternalData,
+        NormalDisplay,
+        CaseSenstive,
+        Visible,
+        ReadOnlyValue,
+        OnlyVendorApproved,
+        Exclude,
+        Show
     }
 }

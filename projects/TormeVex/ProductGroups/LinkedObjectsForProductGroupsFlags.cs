@@ -3,25 +3,29 @@ using System;
 namespace TormeVex.ProductGroups
 {
     /// <summary>
-    /// A set of LinkedObjectsForProductGroups kinds, one bit each. There are 65 kinds, more than
-    /// the 64 bits an enum can hold, so the set is two 64-bit words with the | and &amp; of a
-    /// flags enum.
+    /// A set of LinkedObjectsForProductGroups kinds, one bit each. There are more kinds than the
+    /// 64 bits an enum can hold, so the set is three 64-bit words with the | and &amp; of a flags
+    /// enum.
     /// </summary>
     [Serializable]
     public struct LinkedObjectsForProductGroupsFlags : IEquatable<LinkedObjectsForProductGroupsFlags>
     {
         private readonly ulong m_uLow;
         private readonly ulong m_uHigh;
+        private readonly ulong m_uTop;
 
-        private LinkedObjectsForProductGroupsFlags(ulong Low, ulong High)
+        private LinkedObjectsForProductGroupsFlags(ulong Low, ulong High, ulong Top = 0)
         {
             m_uLow = Low;
             m_uHigh = High;
+            m_uTop = Top;
         }
 
         private static LinkedObjectsForProductGroupsFlags Bit(int Index)
         {
-            return Index < 64 ? new LinkedObjectsForProductGroupsFlags(1UL << Index, 0) : new LinkedObjectsForProductGroupsFlags(0, 1UL << (Index - 64));
+            return Index < 64 ? new LinkedObjectsForProductGroupsFlags(1UL << Index, 0)
+                : Index < 128 ? new LinkedObjectsForProductGroupsFlags(0, 1UL << (Index - 64))
+                : new LinkedObjectsForProductGroupsFlags(0, 0, 1UL << (Index - 128));
         }
 
         public static readonly LinkedObjectsForProductGroupsFlags None = new LinkedObjectsForProductGroupsFlags(0, 0);
@@ -90,15 +94,83 @@ namespace TormeVex.ProductGroups
         public static readonly LinkedObjectsForProductGroupsFlags WindowsetDimension = Bit(62);
         public static readonly LinkedObjectsForProductGroupsFlags WindowsetDimensionAnswer = Bit(63);
         public static readonly LinkedObjectsForProductGroupsFlags GrilleType = Bit(64);
+        public static readonly LinkedObjectsForProductGroupsFlags TreeHiddenByDatesInProductGroup = Bit(65);
+        public static readonly LinkedObjectsForProductGroupsFlags GrillePartQuestion = Bit(66);
+        public static readonly LinkedObjectsForProductGroupsFlags QuestionExpressionRule = Bit(67);
+        public static readonly LinkedObjectsForProductGroupsFlags GrillePartAnswer = Bit(68);
+        public static readonly LinkedObjectsForProductGroupsFlags AnswerExpressionRule = Bit(69);
+        public static readonly LinkedObjectsForProductGroupsFlags GrillePriceMatrixPartQuestion = Bit(70);
+        public static readonly LinkedObjectsForProductGroupsFlags GrillePriceMatrixQuestionExpressionRule = Bit(71);
+        public static readonly LinkedObjectsForProductGroupsFlags GrillePriceMatrixPartAnswer = Bit(72);
+        public static readonly LinkedObjectsForProductGroupsFlags GrillePriceMatrixAnswerExpressionRule = Bit(73);
+        public static readonly LinkedObjectsForProductGroupsFlags GrilleAppAnswerExpressionRule = Bit(74);
+        public static readonly LinkedObjectsForProductGroupsFlags MullOption_ProductGroups = Bit(75);
+        public static readonly LinkedObjectsForProductGroupsFlags WindowSetMullOptionAvailable_ProductGroups = Bit(76);
+        public static readonly LinkedObjectsForProductGroupsFlags ExtensibleMullQuestion_ProductGroups = Bit(77);
+        public static readonly LinkedObjectsForProductGroupsFlags ExtensibleMullAnswer_ProductGroups = Bit(78);
+        public static readonly LinkedObjectsForProductGroupsFlags DeckMullOption_CPFRules = Bit(79);
+        public static readonly LinkedObjectsForProductGroupsFlags DeckMullOptionAvailable_CPFRules = Bit(80);
+        public static readonly LinkedObjectsForProductGroupsFlags MullOption_CPFRules = Bit(81);
+        public static readonly LinkedObjectsForProductGroupsFlags PanningMullOption_CPFRules = Bit(82);
+        public static readonly LinkedObjectsForProductGroupsFlags WindowSetMullOptionAvailable_CPFRules = Bit(83);
+        public static readonly LinkedObjectsForProductGroupsFlags MullQuestion_CPFRules = Bit(84);
+        public static readonly LinkedObjectsForProductGroupsFlags MullAnswer_CPFRules = Bit(85);
+        public static readonly LinkedObjectsForProductGroupsFlags WSIDAndGAIAndWID = Bit(86);
+        public static readonly LinkedObjectsForProductGroupsFlags GrilleAppID = Bit(87);
+        public static readonly LinkedObjectsForProductGroupsFlags HierarchyToGrilleAppID = Bit(88);
+        public static readonly LinkedObjectsForProductGroupsFlags VendorSubdivisionToGrilleAppID = Bit(89);
+        public static readonly LinkedObjectsForProductGroupsFlags HierarchyToGrilleAppIDAndQS = Bit(90);
+        public static readonly LinkedObjectsForProductGroupsFlags VendorSubdivisionToGrilleAppIDAndQS = Bit(91);
+        public static readonly LinkedObjectsForProductGroupsFlags WSIDAndGPIAndWID = Bit(92);
+        public static readonly LinkedObjectsForProductGroupsFlags GrillePatternID = Bit(93);
+        public static readonly LinkedObjectsForProductGroupsFlags HierarchyToGrillePatternID = Bit(94);
+        public static readonly LinkedObjectsForProductGroupsFlags VendorWorkplaceVersionToGrillePatternID = Bit(95);
+        public static readonly LinkedObjectsForProductGroupsFlags WindowGrilleApp = Bit(96);
+        public static readonly LinkedObjectsForProductGroupsFlags CPFGrilleApp = Bit(97);
+        public static readonly LinkedObjectsForProductGroupsFlags CPFWindowGrilleApp = Bit(98);
+        public static readonly LinkedObjectsForProductGroupsFlags WindowGrillePattern = Bit(99);
+        public static readonly LinkedObjectsForProductGroupsFlags CPFGrillePattern = Bit(100);
+        public static readonly LinkedObjectsForProductGroupsFlags CPFWindowGrillePattern = Bit(101);
+        public static readonly LinkedObjectsForProductGroupsFlags Question_Repl_Qs_for_GpiWidWsidClientbColId = Bit(102);
+        public static readonly LinkedObjectsForProductGroupsFlags Question_Std = Bit(103);
+        public static readonly LinkedObjectsForProductGroupsFlags Answer_For_GpiWidWsidClientbColid_QuestionID = Bit(104);
+        public static readonly LinkedObjectsForProductGroupsFlags Answer_Std = Bit(105);
+        public static readonly LinkedObjectsForProductGroupsFlags GrilleStyleQuestion = Bit(106);
+        public static readonly LinkedObjectsForProductGroupsFlags GrilleStyleAnswer = Bit(107);
+        public static readonly LinkedObjectsForProductGroupsFlags GrilleAppQuestionAnswer = Bit(108);
+        public static readonly LinkedObjectsForProductGroupsFlags Windowsets = Bit(109);
+        public static readonly LinkedObjectsForProductGroupsFlags DimensionsInSeries = Bit(110);
+        public static readonly LinkedObjectsForProductGroupsFlags DimensionInWindowsetBOM1 = Bit(111);
+        public static readonly LinkedObjectsForProductGroupsFlags DimensionInWindowsetBOM2 = Bit(112);
+        public static readonly LinkedObjectsForProductGroupsFlags AnswerInWindowsetBOM1 = Bit(113);
+        public static readonly LinkedObjectsForProductGroupsFlags AnswerInWindowsetBOM2 = Bit(114);
+        public static readonly LinkedObjectsForProductGroupsFlags QuestionAnswer = Bit(115);
+        public static readonly LinkedObjectsForProductGroupsFlags LayoutQuestionBOM1 = Bit(116);
+        public static readonly LinkedObjectsForProductGroupsFlags LayoutQuestionAnswerBOM1 = Bit(117);
+        public static readonly LinkedObjectsForProductGroupsFlags LayoutQuestionAnswer = Bit(118);
+        public static readonly LinkedObjectsForProductGroupsFlags WindowMullOption = Bit(119);
+        public static readonly LinkedObjectsForProductGroupsFlags WindowMullVerticalOption = Bit(120);
+        public static readonly LinkedObjectsForProductGroupsFlags WindowMullHorizontalOption = Bit(121);
+        public static readonly LinkedObjectsForProductGroupsFlags MullVerticalAllObjects = Bit(122);
+        public static readonly LinkedObjectsForProductGroupsFlags MullVerticalAllAnswers = Bit(123);
+        public static readonly LinkedObjectsForProductGroupsFlags MullHorizontalAllObjects = Bit(124);
+        public static readonly LinkedObjectsForProductGroupsFlags MullHorizontalAllAnswers = Bit(125);
+        public static readonly LinkedObjectsForProductGroupsFlags Mull = Bit(126);
+        public static readonly LinkedObjectsForProductGroupsFlags HorizontalMullOption = Bit(127);
+        public static readonly LinkedObjectsForProductGroupsFlags VerticalMullOption = Bit(128);
+        public static readonly LinkedObjectsForProductGroupsFlags Mull_HorizMull = Bit(129);
+        public static readonly LinkedObjectsForProductGroupsFlags HorizMullOption = Bit(130);
+        public static readonly LinkedObjectsForProductGroupsFlags Mull_VertMull = Bit(131);
+        public static readonly LinkedObjectsForProductGroupsFlags VertMullOption = Bit(132);
 
         public static LinkedObjectsForProductGroupsFlags operator |(LinkedObjectsForProductGroupsFlags a, LinkedObjectsForProductGroupsFlags b)
         {
-            return new LinkedObjectsForProductGroupsFlags(a.m_uLow | b.m_uLow, a.m_uHigh | b.m_uHigh);
+            return new LinkedObjectsForProductGroupsFlags(a.m_uLow | b.m_uLow, a.m_uHigh | b.m_uHigh, a.m_uTop | b.m_uTop);
         }
 
         public static LinkedObjectsForProductGroupsFlags operator &(LinkedObjectsForProductGroupsFlags a, LinkedObjectsForProductGroupsFlags b)
         {
-            return new LinkedObjectsForProductGroupsFlags(a.m_uLow & b.m_uLow, a.m_uHigh & b.m_uHigh);
+            return new LinkedObjectsForProductGroupsFlags(a.m_uLow & b.m_uLow, a.m_uHigh & b.m_uHigh, a.m_uTop & b.m_uTop);
         }
 
         public static bool operator ==(LinkedObjectsForProductGroupsFlags a, LinkedObjectsForProductGroupsFlags b)
@@ -113,7 +185,7 @@ namespace TormeVex.ProductGroups
 
         public bool Equals(LinkedObjectsForProductGroupsFlags other)
         {
-            return m_uLow == other.m_uLow && m_uHigh == other.m_uHigh;
+            return m_uLow == other.m_uLow && m_uHigh == other.m_uHigh && m_uTop == other.m_uTop;
         }
 
         public override bool Equals(object obj)
@@ -123,7 +195,7 @@ namespace TormeVex.ProductGroups
 
         public override int GetHashCode()
         {
-            return (m_uLow ^ m_uHigh).GetHashCode();
+            return (m_uLow ^ m_uHigh ^ m_uTop).GetHashCode();
         }
     }
 }

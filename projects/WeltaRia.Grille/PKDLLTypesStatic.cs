@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 
-namespace WeltaRia
+namespace TormeVex
 {
     /// <summary>Conversions between <see cref="PKDLLTypesFlags"/> and <see cref="PKDLLTypes"/>.</summary>
     public static class PKDLLTypesStatic

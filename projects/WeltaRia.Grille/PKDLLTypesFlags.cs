@@ -1,6 +1,6 @@
 using System;
 
-namespace WeltaRia
+namespace TormeVex
 {
     /// <summary>A set of <see cref="PKDLLTypes"/>, one flag each under the same name, as a configuration writes it ("Window, Advantage").</summary>
     [Flags]
@@ -19,6 +19,9 @@ namespace WeltaRia
         Parametric = 1 << 9,
         Wrap = 1 << 10,
         VBNET = 1 << 11,
-        Advantage = 1 << 12
+        Advantage = 1 << 12,
+        Attributes = 1 << 13,
+        ProductLine = 1 << 14,
+        MullWindowGroup = 1 << 15
     }
 }

@@ -1,7 +1,7 @@
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 
-namespace WeltaRia
+namespace TormeVex
 {
     /// <summary>
     /// The PK DLLs of a PK version, indexed as they are added by base name and kind: the key is the

@@ -1,4 +1,4 @@
-namespace WeltaRia
+namespace TormeVex
 {
     /// <summary>The kinds of PK library the client loads.</summary>
     public enum PKDLLTypes
@@ -15,6 +15,9 @@ namespace WeltaRia
         Parametric,
         Wrap,
         VBNET,
-        Advantage
+        Advantage,
+        Attributes,
+        ProductLine,
+        MullWindowGroup
     }
 }

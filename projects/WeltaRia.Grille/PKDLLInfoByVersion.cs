@@ -1,4 +1,4 @@
-namespace WeltaRia
+namespace TormeVex
 {
     /// <summary>
     /// One PK DLL of a PK version: its kind and ID, the brand it belongs to (0: unbranded), its

@@ -1,0 +1,7 @@
+namespace TormeVex.CentralizedProductFiltering
+{
+    /// <summary>The centralized product filter rules of one brand.</summary>
+    public class CentralizedProductFilterRuleSet
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace TormeVex
+{
+    /// <summary>One NFRC ratings row: the values of its fields.</summary>
+    public class NFRCAnswerValues
+    {
+    }
+}

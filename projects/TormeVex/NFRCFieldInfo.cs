@@ -1,0 +1,7 @@
+namespace TormeVex
+{
+    /// <summary>An NFRC field a lookup matches on: its value and how it is compared.</summary>
+    public class NFRCFieldInfo
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace TormeVex.NameValue
+{
+    /// <summary>A name with its integer ID.</summary>
+    public class NameID
+    {
+    }
+}

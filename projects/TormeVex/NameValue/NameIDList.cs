@@ -1,0 +1,7 @@
+namespace TormeVex.NameValue
+{
+    /// <summary>Names with their integer IDs.</summary>
+    public class NameIDList : System.Collections.Generic.List<NameID>
+    {
+    }
+}

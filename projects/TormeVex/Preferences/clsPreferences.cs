@@ -1,0 +1,7 @@
+namespace TormeVex.Preferences
+{
+    /// <summary>One preference: a value the user or brand sets for a question or dimension.</summary>
+    public class clsPreferences
+    {
+    }
+}

@@ -1,0 +1,8 @@
+namespace TormeVex
+{
+    /// <summary>The web page a configurator runs in; Unknown for the desktop program.</summary>
+    public enum WebConfiguratorContext
+    {
+        Unknown
+    }
+}

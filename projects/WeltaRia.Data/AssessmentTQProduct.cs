@@ -1,0 +1,7 @@
+namespace WeltaRia.Data
+{
+    /// <summary>A touch-quote or assessment product.</summary>
+    public class AssessmentTQProduct
+    {
+    }
+}

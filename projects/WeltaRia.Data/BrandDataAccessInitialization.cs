@@ -1,0 +1,7 @@
+namespace WeltaRia.Data
+{
+    /// <summary>What a brand's data access is opened with.</summary>
+    public class BrandDataAccessInitialization
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia.Data
+{
+    /// <summary>A guided product selection mapping to a window set.</summary>
+    public class GpsWindowSetMapping
+    {
+    }
+}

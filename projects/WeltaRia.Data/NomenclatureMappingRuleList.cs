@@ -1,0 +1,7 @@
+namespace WeltaRia.Data
+{
+    /// <summary>Nomenclature mapping rules.</summary>
+    public class NomenclatureMappingRuleList : System.Collections.Generic.List<NomenclatureMappingRule>
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia.Data
+{
+    /// <summary>The results of a nomenclature search.</summary>
+    public class NomenclatureSearchResultList
+    {
+    }
+}

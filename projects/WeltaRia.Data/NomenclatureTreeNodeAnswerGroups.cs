@@ -1,0 +1,7 @@
+namespace WeltaRia.Data
+{
+    /// <summary>The answers of a nomenclature tree node, by group.</summary>
+    public class NomenclatureTreeNodeAnswerGroups
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia.Data
+{
+    /// <summary>Nomenclature versions.</summary>
+    public class NomenclatureVersionList : System.Collections.Generic.List<NomenclatureVersion>
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia.Data
+{
+    /// <summary>The price books of a brand.</summary>
+    public class PKPriceBookList
+    {
+    }
+}

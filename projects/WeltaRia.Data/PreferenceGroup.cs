@@ -1,0 +1,7 @@
+namespace WeltaRia.Data
+{
+    /// <summary>A group of preferences.</summary>
+    public class PreferenceGroup
+    {
+    }
+}

@@ -1,0 +1,8 @@
+namespace WeltaRia.Data
+{
+    /// <summary>The pricing rules a brand's data access prices with.</summary>
+    public enum PricingVersions
+    {
+        Default
+    }
+}

@@ -1,0 +1,9 @@
+namespace WeltaRia.Data
+{
+    /// <summary>The layout of the attribute tables in a brand's RaptorDB store.</summary>
+    public enum RaptorDBAttributeSchemaVersion
+    {
+        None,
+        Original
+    }
+}

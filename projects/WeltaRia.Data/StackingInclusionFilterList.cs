@@ -1,0 +1,7 @@
+namespace WeltaRia.Data
+{
+    /// <summary>Which window sets a stacking inclusion allows.</summary>
+    public class StackingInclusionFilterList
+    {
+    }
+}

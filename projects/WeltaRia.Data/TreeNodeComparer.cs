@@ -1,0 +1,15 @@
+using System;
+using System.Collections.Generic;
+
+namespace WeltaRia.Data
+{
+    /// <summary>Orders product tree nodes by their position, then by name.</summary>
+    public class TreeNodeComparer : IComparer<TreeNode>
+    {
+        public int Compare(TreeNode x, TreeNode y)
+        {
+            int order = x.Order.CompareTo(y.Order);
+            return order != 0 ? order : string.Compare(x.DisplayName, y.DisplayName, StringComparison.CurrentCulture);
+        }
+    }
+}

@@ -1,0 +1,9 @@
+namespace WeltaRia.Data
+{
+    /// <summary>The kinds of product tree node.</summary>
+    public enum TreeNodeType
+    {
+        Normal,
+        RetailGroup
+    }
+}

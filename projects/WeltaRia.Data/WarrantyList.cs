@@ -1,0 +1,7 @@
+namespace WeltaRia.Data
+{
+    /// <summary>The warranties a brand offers.</summary>
+    public class WarrantyList
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia.Data
+{
+    /// <summary>The window sets of a tree node with their images.</summary>
+    public class WindowSetImagesList
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia.Data
+{
+    /// <summary>A cache of objects by integer key.</summary>
+    public class ZALDETIACache
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>A room of a quote and its questions.</summary>
+    public class ARoom
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>A window's dimension group.</summary>
+    public class DimensionGroup
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>The grille applications of a window.</summary>
+    public class GrilleAppList
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>The grille patterns of a window.</summary>
+    public class GrillePatternList
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>A grille question.</summary>
+    public class GrilleQuestion
+    {
+    }
+}

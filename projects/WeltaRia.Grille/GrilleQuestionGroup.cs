@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>The grille questions of a window.</summary>
+    public class GrilleQuestionGroup
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>A standard size a look recommends.</summary>
+    public interface IStandardSizeRecommendation
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>The standard sizes a look recommends.</summary>
+    public interface IStandardSizeRecommendationCollection
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>A question with integer answers.</summary>
+    public class QuestionInt : Question
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>A ratio of a look.</summary>
+    public class Ratio
+    {
+    }
+}

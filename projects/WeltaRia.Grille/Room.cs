@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>The standard room.</summary>
+    public class Room : ARoom
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>A window set's system settings.</summary>
+    public class SystemSettingList
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>A wrapping question group of a window.</summary>
+    public class WrappingQAGroup
+    {
+    }
+}

@@ -1,0 +1,13 @@
+namespace WeltaRia
+{
+    /// <summary>The layout of a product group's attribute table.</summary>
+    public enum AttributesTableFormat
+    {
+        Normalized,
+        New,
+        Version1,
+        Version2,
+        OldFormat,
+        NewFormat
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia.DoorModels
+{
+    /// <summary>A door model and its presets.</summary>
+    public class DoorModel
+    {
+    }
+}

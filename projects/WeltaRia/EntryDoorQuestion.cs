@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>A question assigned to an entry door group.</summary>
+    public class EntryDoorQuestion
+    {
+    }
+}

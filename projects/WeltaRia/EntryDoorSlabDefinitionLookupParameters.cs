@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>What an entry door slab definition is looked up by.</summary>
+    public class EntryDoorSlabDefinitionLookupParameters
+    {
+    }
+}

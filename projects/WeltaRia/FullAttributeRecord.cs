@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>One attribute record of a product group: its three keys, value and dates.</summary>
+    public class FullAttributeRecord
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>The limitation values of a series, product type and shape.</summary>
+    public class LimitationValueList
+    {
+    }
+}

@@ -1,0 +1,10 @@
+namespace WeltaRia
+{
+    /// <summary>The direction of a mull between two units.</summary>
+    public enum MullOrientations
+    {
+        Deck,
+        Vertical,
+        Horizontal
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>The NFRC values of a unit's answers.</summary>
+    public class NFRCValueList
+    {
+    }
+}

@@ -1,0 +1,14 @@
+namespace WeltaRia
+{
+    /// <summary>The kind of question whose extra fields are read.</summary>
+    public enum QuestionExtraFieldType
+    {
+        Webset,
+        DimensionId,
+        QuestionInstanceId,
+        QuestionInstanceStatus,
+        WindowSetStatus,
+        AnswerIdentifier,
+        DataMethod
+    }
+}
