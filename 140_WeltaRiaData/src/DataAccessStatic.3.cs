@@ -108,7 +108,7 @@ namespace WeltaRia.Data
                 {
                     // LogPKCacheUsage is a flag set, so each kind of event is switched on by its
                     // own bit.
-                    if ((config.LogPKCacheUsage & LogPKCacheOptions.PKCacheHit) == LogPKCacheOptions.PKCacheHit)
+                    if ((config.LogPKCacheUsage & PKCacheLogLevels.PKCacheHit) == PKCacheLogLevels.PKCacheHit)
                     {
                         string assemblyString;
 
@@ -133,7 +133,7 @@ namespace WeltaRia.Data
                 }
                 else
                 {
-                    if ((config.LogPKCacheUsage & LogPKCacheOptions.PKCacheMiss) == LogPKCacheOptions.PKCacheMiss)
+                    if ((config.LogPKCacheUsage & PKCacheLogLevels.PKCacheMiss) == PKCacheLogLevels.PKCacheMiss)
                     {
                         // The exclusion list only filters misses, never hits. It must be non-null
                         // whenever miss logging is on.
@@ -159,7 +159,7 @@ namespace WeltaRia.Data
 
         internal static void LogPKCacheClassAdd(PKDLLTypes dllType, string dllID, object cachedObj, ParadigmPlusAppConfig config, int brandID, Int32 mruNumber)
         {
-            if ((config.LogPKCacheUsage & LogPKCacheOptions.ClassesAddedToTheCache) == LogPKCacheOptions.ClassesAddedToTheCache)
+            if ((config.LogPKCacheUsage & PKCacheLogLevels.ClassesAddedToTheCache) == PKCacheLogLevels.ClassesAddedToTheCache)
             {
                 string assemblyString;
 

@@ -207,7 +207,7 @@ namespace WeltaRia.Data
                     // cache files separately.
                     if (TerminalServer.IsTerminalSession())
                     {
-                        if ((m_oAppConfig.SharedDatabasesForTerminalServices & SharedDatabases.NFRCGroups) == SharedDatabases.NFRCGroups)
+                        if ((m_oAppConfig.SharedDatabasesForTerminalServices & SharedDatabasesForTerminalServices.NFRCGroups) == SharedDatabasesForTerminalServices.NFRCGroups)
                             bUseNfrcDiskCache = true;
                         else
                             bUseNfrcDiskCache = false;

@@ -681,12 +681,12 @@ namespace WeltaRia.Data
                 sb.AppendLine("SELECT PGL.ObjectIDInt, PG.Name FROM ProductGroupLinks PGL");
                 sb.AppendLine("INNER JOIN ProductGroups PG ON PG.ID = PGL.ProductGroupID");
                 sb.AppendLine("WHERE ( PGL.LinkType =");
-                sb.Append((int)ProductGroupLinkTypeValues.Windowset);
+                sb.Append((int)TormeVex.ProductGroups.ProductGroupLinkTypes.WindowSet);
                 sb.Append(" AND PGL.ObjectIDInt = ");
                 sb.Append(wsid);
                 sb.Append(")");
                 sb.AppendLine("OR (PGL.LinkType = ");
-                sb.Append((int)ProductGroupLinkTypeValues.ProductTree);
+                sb.Append((int)TormeVex.ProductGroups.ProductGroupLinkTypes.TreeNode);
                 sb.Append(" AND PGL.ObjectIDInt IN ( ");
                 sb.Append(String.Join(",", productTreeIDs.ToArray()));
                 sb.Append("));");

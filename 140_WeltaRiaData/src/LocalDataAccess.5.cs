@@ -4,6 +4,7 @@ using System.Collections.Generic;
 using System.Data;
 using System.Linq;
 using TormeVex;
+using ZALDETIA.LocalDataAccess;
 
 namespace WeltaRia.Data
 {
@@ -28,12 +29,12 @@ namespace WeltaRia.Data
                 oDim.CommonLogicValue = (WeltaRia.CommonLogicValues)Convert.ToInt32(reader["CommonLogicValue"]);
             }
 
-            if (m_eCurrentSchemaVersion >= SchemaVersions.Version3 && reader["IncludeInAttributeDisplay"] != System.DBNull.Value)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version3 && reader["IncludeInAttributeDisplay"] != System.DBNull.Value)
             {
                 oDim.IncludeInAttributeDisplay = Convert.ToBoolean(reader["IncludeInAttributeDisplay"]);
             }
 
-            if (m_eCurrentSchemaVersion >= SchemaVersions.Version33)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version33)
             {
                 if (reader["ConsistencyCheck"] != System.DBNull.Value)
                 {
@@ -45,7 +46,7 @@ namespace WeltaRia.Data
                 }
             }
 
-            if (LoadRequireAllUnits && m_eCurrentSchemaVersion >= SchemaVersions.Version10 && reader["RequireAllUnitsInWindowSetSelected"] != System.DBNull.Value)
+            if (LoadRequireAllUnits && m_eCurrentSchemaVersion >= DBSchemaVersions.Version10 && reader["RequireAllUnitsInWindowSetSelected"] != System.DBNull.Value)
             {
                 oDim.RequireAllUnitsInWindowSetSelected =
                     Convert.ToBoolean(reader["RequireAllUnitsInWindowSetSelected"]);
@@ -76,19 +77,19 @@ namespace WeltaRia.Data
             }
 
             //Only Control dimensions should support this field, so that's how we are verifying them here
-            if (m_eCurrentSchemaVersion >= SchemaVersions.Version14 && reader["UnansweredStopType"] != System.DBNull.Value)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version14 && reader["UnansweredStopType"] != System.DBNull.Value)
             {
                 oDim.UnansweredStopType = (StopTypeEnum)Convert.ToInt32(reader["UnansweredStopType"]);
             }
 
-            if (m_eCurrentSchemaVersion >= SchemaVersions.Version25 && reader["ShowAlternateUOM"] != System.DBNull.Value)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version25 && reader["ShowAlternateUOM"] != System.DBNull.Value)
             {
                 oDim.ShowAlternateUOM = Convert.ToBoolean(reader["ShowAlternateUOM"]);
             }
 
             // we can't count on MeasurementType to determine whether we should load text help
             // since MeasurementType can only == Inch, Meter, DBU
-            if (m_eCurrentSchemaVersion >= SchemaVersions.Version66)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version66)
             {
                 DataAccessStatic.AddInfoLinks(oDim, reader, eTranslationTable, oDim.DimensionID.ToString(), m_bEnableTranslator, m_oTranslator);
             }
@@ -140,7 +141,7 @@ namespace WeltaRia.Data
                 oAnswer.DefaultVisible = visible;
                 dimension.Answers.Add(oAnswer);
 
-                if (m_eCurrentSchemaVersion >= SchemaVersions.Version10)
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version10)
                 {
                     if (dr["HelpImage"] != System.DBNull.Value)
                     {
@@ -277,11 +278,11 @@ namespace WeltaRia.Data
                     if (retval == null)
                     {
                         string sql1 = "select Moniker, DISPNAME, NAME, TreeID, Facing, Stackable, KeepGrowVisible, CenterStack, MullsDefineStandard";
-                        if (m_eCurrentSchemaVersion >= SchemaVersions.Version6)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version6)
                         {
                             sql1 += ", ShapeID, ProductTypeID, SeriesID, ProductConfigurationID, BaseProductTypeID, ObjectTypeID";
                         }
-                        if (m_eCurrentSchemaVersion >= SchemaVersions.Version54)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version54)
                         {
                             sql1 += ", FlankerCallSizeAvailability";
                         }
@@ -319,7 +320,7 @@ namespace WeltaRia.Data
                                     tempName = reader["Name"].ToString();
                                     tempTreeID = Convert.ToInt32(reader["TreeID"]);
 
-                                    if (m_eCurrentSchemaVersion >= SchemaVersions.Version6)
+                                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version6)
                                     {
                                         //Handle null values for the foreign keys
                                         tempProductConfig = reader["ProductConfigurationID"];
@@ -335,7 +336,7 @@ namespace WeltaRia.Data
                                     tempKeepGrowVisible = Convert.ToBoolean(Convert.ToInt32(reader["KeepGrowVisible"]));
                                     tempCenterStack = Convert.ToBoolean(Convert.ToInt32(reader["CenterStack"]));
                                     tempMullsDefineStandard = reader["MullsDefineStandard"];
-                                    if (m_eCurrentSchemaVersion >= SchemaVersions.Version54 && reader["FlankerCallSizeAvailability"] != DBNull.Value)
+                                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version54 && reader["FlankerCallSizeAvailability"] != DBNull.Value)
                                     {
                                         tempFCSA = (FlankerCallSizeAvailability)Enum.ToObject(typeof(FlankerCallSizeAvailability), Convert.ToByte(reader["FlankerCallSizeAvailability"]));
                                     }
@@ -364,7 +365,7 @@ namespace WeltaRia.Data
                                 retval.Name = DataAccessStatic.Translate(tempName, TranslationTables.Windowset, retval.WSID.ToString(), "Name", m_bEnableTranslator, m_oTranslator);
                                 retval.TreeID = tempTreeID;
 
-                                if (m_eCurrentSchemaVersion >= SchemaVersions.Version6)
+                                if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version6)
                                 {
                                     //Same note goes here as above - we are checking for non-null values, and if not null, we will assume the cast from
                                     //DB float / double / int is the same
@@ -419,7 +420,7 @@ namespace WeltaRia.Data
 
                                 // If we're using product group dates (scheme 4 or better is required for this)
                                 // then get the associated WID
-                                if ((m_oAppConfig == null || m_oAppConfig.UseProductGroupDates) && m_eCurrentSchemaVersion >= SchemaVersions.Version4
+                                if ((m_oAppConfig == null || m_oAppConfig.UseProductGroupDates) && m_eCurrentSchemaVersion >= DBSchemaVersions.Version4
                                     && retval.ObjectType == WindowObjectTypes.Windowset)
                                 {
                                     sql1 = "select WID from WindowsToWindowSets where WSID = " + Convert.ToString(WSID);
@@ -505,7 +506,7 @@ namespace WeltaRia.Data
                     {
                         // Errors that PKError reports as handled come from an empty windowset.
                         // They are allowed through, and the windowset is returned uninitialized.
-                        if (PKError.clsPKError.HandleError(ex))
+                        if (ZALDETIA.PKError.clsPKError.HandleError(ex))
                         {
                             //This happens when the windowset is empty, so we are ignoring it - the net addedge will have to handle the possibility it wasn't initialized
                             //This happens if there are no windows in the windowset.  Ignore it.

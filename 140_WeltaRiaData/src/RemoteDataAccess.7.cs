@@ -236,7 +236,7 @@ namespace WeltaRia.Data
 
                     // From Version44 the name comes from a stored procedure; older schemas read
                     // the table directly.
-                    if (m_eCurrentSchemaVersion >= SchemaVersion.Version44)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version44)
                     {
                         oCommand = new SqlCommand("GetWindowSetName", oSQLConnection);
                         oCommand.CommandType = CommandType.StoredProcedure;
@@ -287,7 +287,7 @@ namespace WeltaRia.Data
                     if (altFullName != null) return altFullName;
 
                     //Default behaviour
-                    if (m_eCurrentSchemaVersion >= SchemaVersion.Version44)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version44)
                     {
                         oCommand = new SqlCommand("GetWindowSetName", oSQLConnection);
                         oCommand.CommandType = CommandType.StoredProcedure;

@@ -1,3 +1,9 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex.ProductGroups;
+
 namespace TormeVex
 {
     /// <summary>The product categories of a catalog level, as tree objects.</summary>

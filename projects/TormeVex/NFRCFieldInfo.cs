@@ -1,7 +1,17 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex.ProductGroups;
+
 namespace TormeVex
 {
     /// <summary>An NFRC field a lookup matches on: its value and how it is compared.</summary>
     public class NFRCFieldInfo
     {
+
+        public string ID { get; set; }
+
+        public string Value { get; set; }
     }
 }

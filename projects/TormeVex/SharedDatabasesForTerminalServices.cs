@@ -14,7 +14,7 @@ namespace TormeVex
         Inventory = 16,
         Catalog = 32,
         CertifiedModCodes = 64,
-        HasFlag,
-        SQLToAccessDB
+        SQLToAccessDB = 128,
+        NFRCGroups = 256
     }
 }

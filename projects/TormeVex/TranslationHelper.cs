@@ -1,3 +1,7 @@
+using System;
+using System.Collections;
+using System.IO;
+using TormeVex.ProductGroups;
 using System.Collections.Generic;
 
 namespace TormeVex

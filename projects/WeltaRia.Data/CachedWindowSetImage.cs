@@ -1,7 +1,28 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
 namespace WeltaRia.Data
 {
     /// <summary>A window set's images as cached.</summary>
     public class CachedWindowSetImage
     {
+
+        public byte[] ImageBytes { get; set; }
+
+        public int Order { get; set; }
+
+        public int WindowSetID { get; set; }
+
+        public string Name { get; set; }
+
+        public string InfoLinkIconURL { get; set; }
+
+        public string InfoLinkToolTipMessage { get; set; }
+
+        public string InfoLinkURL { get; set; }
     }
 }

@@ -1,3 +1,7 @@
+using System.Collections;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
 using System;
 using System.Collections.Generic;
 using System.Xml;

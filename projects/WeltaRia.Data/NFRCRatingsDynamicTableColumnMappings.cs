@@ -1,7 +1,28 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
 namespace WeltaRia.Data
 {
     /// <summary>The columns of the NFRC ratings table, found on first use.</summary>
-    public class NFRCRatingsDynamicTableColumnMappings
+    internal class NFRCRatingsDynamicTableColumnMappings
     {
+
+        public Dictionary<int, string> CPDIACodeReverseMapping { get; set; }
+
+        public Dictionary<int, string> CPDManufacturerIdentifierReverseMapping { get; set; }
+
+        public Dictionary<string, int> CPDIACodeMapping { get; set; }
+
+        public Dictionary<string, int> CPDManufacturerIdentifierMapping { get; set; }
+
+        public NFRCRatingsTableTypes NFRCRatingsTableType { get; set; }
+
+        public Dictionary<string, NFRCFields> NameToTypeMapping { get; } = new Dictionary<string, NFRCFields>();
+
+        public Dictionary<NFRCFields, string> TypeToNameMapping { get; } = new Dictionary<NFRCFields, string>();
     }
 }

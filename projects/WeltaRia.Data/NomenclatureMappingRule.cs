@@ -1,7 +1,32 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
 namespace WeltaRia.Data
 {
     /// <summary>A rule mapping a nomenclature answer to window answers.</summary>
     public class NomenclatureMappingRule
     {
+
+        public Guid NomenclatureAnswer { get; set; }
+
+        public List<int> SeriesIDs { get; set; }
+
+        public List<int> WindowSetIDs { get; set; }
+
+        public QAPairList LayoutAnswers { get; set; }
+
+        public QAPairList WindowAnswers { get; set; }
+
+        public QAPairList WrappingAnswers { get; set; }
+
+        public int GrilleAppAnswer { get; set; }
+
+        public int GrillePatternAnswer { get; set; }
+
+        public int ID { get; set; }
     }
 }

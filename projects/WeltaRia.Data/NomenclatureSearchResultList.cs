@@ -1,7 +1,14 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
 namespace WeltaRia.Data
 {
     /// <summary>The results of a nomenclature search.</summary>
-    public class NomenclatureSearchResultList
+    public class NomenclatureSearchResultList : List<NomenclatureSearchResult>
     {
     }
 }

@@ -1,7 +1,24 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
 namespace WeltaRia.Data
 {
     /// <summary>A group of preferences.</summary>
     public class PreferenceGroup
     {
+
+        public string BackendName { get; set; }
+
+        public string GroupName { get; set; }
+
+        public int BrandID { get; set; }
+
+
+
+        public List<clsPrefHeader> Headers { get; } = new List<clsPrefHeader>();
     }
 }

@@ -1,7 +1,20 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
 namespace WeltaRia.Data
 {
     /// <summary>A window set's retail product category.</summary>
     public class RetailProductCategoryMapping
     {
+
+        public int CategoryID { get; set; }
+
+        public int TreeID { get; set; }
+
+        public int WindowSetID { get; set; }
     }
 }

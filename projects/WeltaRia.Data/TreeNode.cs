@@ -1,3 +1,8 @@
+using System;
+using System.Collections;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
 using System.Collections.Generic;
 using System.Drawing;
 

@@ -1,3 +1,7 @@
+using System;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
 using System.Collections;
 using System.Collections.Generic;
 

@@ -1,9 +1,14 @@
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using TormeVex;
+using TormeVex.ProductGroups;
 using System;
 
 namespace WeltaRia
 {
     /// <summary>A grille application (grille type) and its questions.</summary>
-    public abstract class AGrilleApp
+    public abstract class AGrilleApp : AVSAObject
     {
         public Guid ID { get; set; } = Guid.NewGuid();
         public int GAI { get; set; }
@@ -27,6 +32,49 @@ namespace WeltaRia
         public void TrackQuestionChange(Question question, Answer answer)
         {
             question.CurrentAnswer = answer;
+        }
+
+        public string Moniker { get; set; }
+
+        public float BarThickness { get; set; }
+
+        public float ExteriorOffset { get; set; }
+
+        public float InteriorOffset { get; set; }
+
+        public float InternalOffset { get; set; }
+
+        public float LightSpeedOffsetHead { get; set; }
+
+        public float LightSpeedOffsetSide { get; set; }
+
+        public float MinDistance { get; set; }
+
+        public bool TDL { get; set; }
+
+        public int Order { get; set; }
+
+        public string HelpImage { get; set; }
+
+        public string HelpDescription { get; set; }
+
+        public string HoverText { get; set; }
+
+        public TormeVex.ProductGroups.clsProductGroup ActiveProductGroup { get; set; }
+
+        public FilteringTypes FilterType { get; set; }
+
+        /// <summary>A copy of the grille application for another data access.</summary>
+        public virtual AGrilleApp Clone(WeltaRia.Data.IDataAccess dataAccess)
+        {
+            AGrilleApp copy = (AGrilleApp)MemberwiseClone();
+            copy.DataAccess = dataAccess;
+            return copy;
+        }
+
+        /// <summary>Sets up what the PK grille application reads from the database for window WID; a PK class adds its own.</summary>
+        public virtual void InitDatabaseObjects(int WID)
+        {
         }
     }
 }

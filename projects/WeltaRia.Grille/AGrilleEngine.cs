@@ -6,7 +6,7 @@ namespace WeltaRia.Grille
     /// The grille engine's steps, one for each pane to fill, and the position the wizard's
     /// buttons move through. The engine that derives from it lays the steps out.
     /// </summary>
-    public abstract class AGrilleEngine
+    public abstract class AGrilleEngine : WeltaRia.AVSAObject
     {
         private int currentIndex;
 
@@ -39,6 +39,27 @@ namespace WeltaRia.Grille
             if (!IsFirstStep())
                 currentIndex--;
             return CurrentStep;
+        }
+
+        /// <summary>Sets up the engine's steps for the window; a PK engine adds its own.</summary>
+        public virtual void SetupSteps()
+        {
+        }
+
+        public virtual void ApplyGrilles()
+        {
+        }
+
+        /// <summary>Makes the grille application the window's current one.</summary>
+        public virtual void ApplyGrilleAppToWindow(AWindow window, AGrilleApp grilleApp)
+        {
+            window.Grilleapp = grilleApp;
+        }
+
+        /// <summary>Makes the grille pattern the window's current one.</summary>
+        public virtual void ApplyGrillePatternToWindow(AWindow window, AGrillePattern grillePattern)
+        {
+            window.Grillepattern = grillePattern;
         }
     }
 }

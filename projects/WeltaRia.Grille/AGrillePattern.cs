@@ -1,9 +1,14 @@
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using TormeVex;
+using TormeVex.ProductGroups;
 using System;
 
 namespace WeltaRia
 {
     /// <summary>A grille pattern and its questions, which each pane answers on its own copy.</summary>
-    public abstract class AGrillePattern
+    public abstract class AGrillePattern : AVSAObject
     {
         public Guid ID { get; set; } = Guid.NewGuid();
         public int GPI { get; set; }
@@ -30,6 +35,37 @@ namespace WeltaRia
         public void TrackQuestionChange(Question question, Answer answer)
         {
             question.CurrentAnswer = answer;
+        }
+
+        public string Moniker { get; set; }
+
+        public int Order { get; set; }
+
+        public bool IsStandardGrillePattern { get; set; }
+
+        public int ParentGrillePatternID { get; set; }
+
+        public string HelpImage { get; set; }
+
+        public string HelpDescription { get; set; }
+
+        public TormeVex.ProductGroups.clsProductGroup ActiveProductGroup { get; set; }
+
+        public FilteringTypes FilterType { get; set; }
+
+        public string BackendName { get; set; }
+
+        /// <summary>A copy of the grille pattern for another data access.</summary>
+        public virtual AGrillePattern Clone(WeltaRia.Data.IDataAccess dataAccess)
+        {
+            AGrillePattern copy = (AGrillePattern)MemberwiseClone();
+            copy.DataAccess = dataAccess;
+            return copy;
+        }
+
+        /// <summary>Sets up what the PK grille pattern reads from the database for window WID; a PK class adds its own.</summary>
+        public virtual void InitDatabaseObjects(int WID)
+        {
         }
     }
 }

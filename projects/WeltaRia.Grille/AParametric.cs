@@ -1,7 +1,24 @@
+using System.IO;
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using TormeVex;
+using TormeVex.ProductGroups;
+
 namespace WeltaRia
 {
     /// <summary>A parametric shape a PK object draws.</summary>
-    public class AParametric
+    public class AParametric : AVSAObject
     {
+
+        public string Moniker { get; set; }
+
+        public string Class { get; set; }
+
+        public virtual AParametric Clone()
+        {
+            return (AParametric)MemberwiseClone();
+        }
     }
 }

@@ -1,13 +1,41 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using TormeVex;
+using TormeVex.ProductGroups;
+
 namespace WeltaRia
 {
     /// <summary>
     /// The PK library that the program loads and hands to each script class it creates: runs a
     /// library function by name, or a function of a numbered PK library class.
     /// </summary>
-    public abstract class AVSALibrary
+    public abstract class AVSALibrary : AVSAObject
     {
         public abstract object RunFunction(string FunctionName, params object[] Parameters);
 
         public abstract object RunPKLibraryClassFunction(int LibraryID, string ClassName, string FunctionName, params object[] Parameters);
+
+        public TormeVex.Quotation.clsQuotation Quote { get; set; }
+
+        public bool InSunRoomConfigurator { get; set; }
+
+        /// <summary>The look a layout answer builds; a PK library that has looks constructs it, others have none.</summary>
+        public virtual ALook<ABaseLook, IStandardSizeRecommendation, IStandardSizeRecommendationAward, IStandardSizeRecommendationCollection> ConstructLook(ConstructLookParameters parameters)
+        {
+            return null;
+        }
+
+        /// <summary>A base look of a look; a PK library that has looks constructs it, others have none.</summary>
+        public virtual ABaseLook ConstructBaseLook(ConstructBaseLookParameters parameters)
+        {
+            return null;
+        }
+
+        /// <summary>Lets the PK library free what it holds.</summary>
+        public virtual void Dispose()
+        {
+        }
     }
 }

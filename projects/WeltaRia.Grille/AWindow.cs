@@ -1,3 +1,7 @@
+using System.Collections;
+using System.Drawing;
+using TormeVex;
+using TormeVex.ProductGroups;
 using System;
 using System.Collections.Generic;
 
@@ -7,7 +11,7 @@ namespace WeltaRia
     /// A window of a product selection: its question groups, its panes and its grille
     /// application and pattern.
     /// </summary>
-    public abstract class AWindow
+    public abstract class AWindow : AVSAObject
     {
         public Guid ID { get; set; } = Guid.NewGuid();
         public QuestionGroupList QuestionGroups { get; } = new QuestionGroupList();
@@ -32,5 +36,104 @@ namespace WeltaRia
 
         /// <summary>Applies the current grille pattern to the window.</summary>
         public abstract void GrillePatternChange();
+
+        public DetachedAnswerList DetachedAnswers { get; set; }
+
+        public AWindowset ParentWindowset { get; set; }
+
+        public int WID { get; set; }
+
+        public WeltaRia.DimensionList Dimensions { get; set; }
+
+        public AnsweredBy GrillePatternAnsweredBy { get; set; }
+
+        public WindowObjectTypes ObjectType { get; set; }
+
+        public int WrapID { get; set; }
+
+        public SystemSettingList SystemSettings { get; set; }
+
+        public string Moniker { get; set; }
+
+        public StandardList Standards { get; set; }
+
+        /// <summary>Lets the PK window draw itself; a PK class draws.</summary>
+        public virtual void DrawMe()
+        {
+        }
+
+        /// <summary>Answers a question with a value and records who answered it.</summary>
+        public virtual void TrackQuestionChange(Question question, float value, AnsweredBy answeredBy)
+        {
+            question.CurrentFloatValue = value;
+            question.AnsweredBy = answeredBy;
+        }
+
+        public List<ASubUnit> SubUnits { get; } = new List<ASubUnit>();
+
+        public int SeriesID { get; set; }
+
+        public int ProductTypeID { get; set; }
+
+        public int ShapeID { get; set; }
+
+        public int BaseProductTypeID { get; set; }
+
+        public int ProductConfigurationID { get; set; }
+
+        public int EntryDoorGroupID { get; set; }
+
+        /// <summary>The call size answer of the given kind of dimension: the backend name of its current answer.</summary>
+        public virtual string GetCallSizeAnswer(MeasurementTypes measurementType, string currentAnswerBackendName)
+        {
+            return currentAnswerBackendName;
+        }
+
+        public WeltaRia.Grille.AGrilleEngine GrilleEngine { get; set; }
+
+        /// <summary>Answers a grille question with the answer of that name and records who answered it.</summary>
+        public virtual void SetGrilleQuestionToAnswer(Question question, string answerName, bool redraw, bool track, AnsweredBy answeredBy)
+        {
+            Answer answer = question.Answers.Find(a => a.BackendName == answerName);
+            if (answer != null)
+            {
+                question.CurrentAnswer = answer;
+                question.AnsweredBy = answeredBy;
+            }
+        }
+
+        public WrappingQAGroup WrappingQAGroup { get; set; }
+
+        public virtual void InitDatabaseObjects()
+        {
+        }
+
+        public virtual object Clone()
+        {
+            return MemberwiseClone();
+        }
+
+        public DimensionGroup DimensionGroup { get; set; }
+
+        public bool IsSubUnit { get; set; }
+
+        public StandardList StandardsCouldBeNull { get; set; }
+
+        public GrilleQuestionGroup GrilleQuestionGroup { get; set; }
+
+        /// <summary>Sets up the window before its answers are loaded; a PK class adds its own.</summary>
+        public virtual void InitializeWindow()
+        {
+        }
+
+        /// <summary>Sets up the window after its answers are loaded; a PK class adds its own.</summary>
+        public virtual void InitializeWindowAfterLoad()
+        {
+        }
+
+        /// <summary>Takes the answers of the given templates; a PK class applies them.</summary>
+        public virtual void LoadFromTemplates(object templates)
+        {
+        }
     }
 }

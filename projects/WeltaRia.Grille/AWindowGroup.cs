@@ -1,3 +1,7 @@
+using System;
+using System.Drawing;
+using TormeVex;
+using TormeVex.ProductGroups;
 using System.Collections;
 using System.Collections.Generic;
 
@@ -7,9 +11,8 @@ namespace WeltaRia
     /// A configured product selection: its windowsets, the objects the program hands it, its
     /// mull window groups and its dimensions.
     /// </summary>
-    public abstract class AWindowGroup
+    public abstract class AWindowGroup : AVSAObject
     {
-        public AVSALibrary LibraryObject { get; set; }
 
         public AVSADataAccess DataAccess { get; set; }
 
@@ -30,5 +33,32 @@ namespace WeltaRia
 
         /// <summary>The drawing of the group, as the render control's prime containers.</summary>
         public abstract ArrayList GetPrimeContainers();
+
+        public PricingVersions PricingVersion { get; set; }
+
+        public TormeVex.Quotation.clsQuotation Quote { get; set; }
+
+        public TormeVex.WebConfiguratorContext WebContext { get; set; }
+
+        public DiscountInfoList AvailableDiscountInfos { get; set; }
+
+        public PromotionList AvailablePromotions { get; set; }
+
+        public WarrantyList WarrantiesAvailable { get; set; }
+
+        public virtual void TrackDimensionChange(Dimension dimension, Answer answer, AnsweredBy answeredBy)
+        {
+            dimension.SetCurrentAnswerAndAnsweredBy(answer, answeredBy);
+        }
+
+        public virtual void InitDatabaseObjects()
+        {
+        }
+
+        public DateTime MarkupDate { get; set; }
+
+        public string CommentRoomField { get; set; }
+
+        public CalculateStartYsVersions CalculateStartYsVersion { get; set; }
     }
 }

@@ -1,3 +1,8 @@
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using TormeVex;
+using TormeVex.ProductGroups;
 using System;
 
 namespace WeltaRia
@@ -22,5 +27,29 @@ namespace WeltaRia
         {
             return StringValue;
         }
+
+        public int Order { get; set; }
+
+        public bool DefaultVisible { get; set; }
+
+        public string HelpDescription { get; set; }
+
+        public string InfoLinkURL { get; set; }
+
+        public string InfoLinkIconURL { get; set; }
+
+        public string InfoLinkToolTipMessage { get; set; }
+
+        public string HoverText { get; set; }
+
+        public TormeVex.ProductGroups.clsProductGroup ActiveProductGroup { get; set; }
+
+        public FilteringTypes FilterType { get; set; }
+
+        public string CustomReportValue { get; set; }
+
+        public int LeadTime { get; set; }
+
+        public bool HasHelp { get; set; }
     }
 }

@@ -10,5 +10,27 @@ namespace WeltaRia
         {
             get { return Find(dimension => dimension.BackendName == BackendName); }
         }
+
+        /// <summary>Adds the dimensions of other that this list does not hold (by ID).</summary>
+        public void Merge(DimensionList other)
+        {
+            if (other == null)
+            {
+                return;
+            }
+            foreach (Dimension dimension in other)
+            {
+                if (!Exists(d => d.DimensionID == dimension.DimensionID))
+                {
+                    Add(dimension);
+                }
+            }
+        }
+
+        /// <summary>The first dimension of the kind; null when none is.</summary>
+        public Dimension FindByType(MeasurementTypes type)
+        {
+            return Find(d => d.MeasurementKind == type);
+        }
     }
 }

@@ -1,7 +1,14 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
 namespace WeltaRia
 {
     /// <summary>The grille applications of a window.</summary>
-    public class GrilleAppList
+    public class GrilleAppList : List<AGrilleApp>
     {
     }
 }

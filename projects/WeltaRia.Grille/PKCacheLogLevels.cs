@@ -5,6 +5,9 @@ namespace WeltaRia
     {
         None = 0,
         AssemblyLoading = 1,
-        MRULoading = 2
+        MRULoading = 2,
+        PKCacheHit = 4,
+        PKCacheMiss = 8,
+        ClassesAddedToTheCache = 16
     }
 }

@@ -1,3 +1,8 @@
+using System;
+using System.Collections;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 
@@ -71,6 +76,18 @@ namespace TormeVex
         {
             base.ClearItems();
             m_dctByBaseNameAndType.Clear();
+        }
+
+        public PKDLLInfoByVersion Find(Predicate<PKDLLInfoByVersion> match)
+        {
+            foreach (PKDLLInfoByVersion oInfo in this)
+            {
+                if (match(oInfo))
+                {
+                    return oInfo;
+                }
+            }
+            return null;
         }
     }
 }

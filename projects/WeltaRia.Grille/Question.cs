@@ -1,3 +1,6 @@
+using System.Collections;
+using System.Drawing;
+using TormeVex.ProductGroups;
 using System;
 using System.Collections.Generic;
 using TormeVex;
@@ -28,6 +31,82 @@ namespace WeltaRia
         public Question Clone()
         {
             return (Question)MemberwiseClone();
+        }
+
+        public TormeVex.ProductGroups.clsProductGroup ActiveProductGroup { get; set; }
+
+        public FilteringTypes FilterType { get; set; }
+
+        public bool HasHelp { get; set; }
+
+        public AnsweredBy AnsweredBy { get; set; }
+
+        public bool UOMConversion { get; set; }
+
+        public bool DefaultVisible { get; set; }
+
+        public bool IncludeInAttributeDisplay { get; set; }
+
+        public bool CheckConsistency { get; set; }
+
+        public bool InconsistencyCheckLocked { get; set; }
+
+        public int QuestionOrder { get; set; }
+
+        public bool ExcludeFromHash { get; set; }
+
+        public StopTypeEnum UnansweredStopType { get; set; }
+
+        public string InfoLinkIconURL { get; set; }
+
+        public string InfoLinkURL { get; set; }
+
+        public string MarketingText { get; set; }
+
+        public bool DefinesStandard { get; set; }
+
+        public bool AllowDrawingPreview { get; set; }
+
+        public bool CausesRedraw { get; set; }
+
+        public CommonLogicValues CommonLogicValue { get; set; }
+
+        public bool DeletesGlass { get; set; }
+
+        public string DefaultAnswer { get; set; }
+
+        public LayoutQuestionTypes LayoutQuestionType { get; set; }
+
+        public string PreferredAnswer { get; set; }
+
+        public string PreferredAnswerValue { get; set; }
+
+        /// <summary>The preferred answer: the answer of the preferred name, else the preferred value; false when there is none.</summary>
+        public bool GetPreferredAnswer(out Answer answer, out string stringValue, out float floatValue)
+        {
+            answer = string.IsNullOrEmpty(PreferredAnswer) ? null : Answers.Find(a => a.BackendName == PreferredAnswer);
+            stringValue = PreferredAnswerValue ?? PreferredAnswer;
+            float.TryParse(PreferredAnswerValue, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out floatValue);
+            return answer != null || !string.IsNullOrEmpty(PreferredAnswer);
+        }
+
+        public bool PreserveOnTransform { get; set; }
+
+        public bool RequireAllUnitsInWindowSetSelected { get; set; }
+
+        /// <summary>Answers the question with its default answer; with applyUnansweredAnswer an unanswered question takes the first visible answer when it has no default.</summary>
+        public void SetDefaultAnswer(bool applyUnansweredAnswer)
+        {
+            Answer answer = string.IsNullOrEmpty(DefaultAnswer) ? null : Answers.Find(a => a.BackendName == DefaultAnswer);
+            if (answer == null && applyUnansweredAnswer && CurrentAnswer == null)
+            {
+                answer = Answers.Find(a => a.Visible);
+            }
+            if (answer != null)
+            {
+                CurrentAnswer = answer;
+                AnsweredBy = AnsweredBy.Default;
+            }
         }
     }
 }

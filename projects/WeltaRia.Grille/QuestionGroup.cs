@@ -1,3 +1,10 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using TormeVex;
+using TormeVex.ProductGroups;
+
 namespace WeltaRia
 {
     public class QuestionGroup
@@ -14,5 +21,19 @@ namespace WeltaRia
                 copy.Questions.Add(question.Clone());
             return copy;
         }
+
+        public Guid ID { get; set; }
+
+        public int GroupOrder { get; set; }
+
+        public string Name { get; set; }
+
+        public ExpandedState CurrentState { get; set; }
+
+        public string InfoLinkURL { get; set; }
+
+        public string InfoLinkIconURL { get; set; }
+
+        public string InfoLinkToolTipMessage { get; set; }
     }
 }

@@ -1,3 +1,8 @@
+using System;
+using System.Collections;
+using System.Drawing;
+using TormeVex;
+using TormeVex.ProductGroups;
 using System.Collections.Generic;
 
 namespace WeltaRia
@@ -17,6 +22,20 @@ namespace WeltaRia
             foreach (QuestionGroup group in this)
                 copy.Add(group.Clone());
             return copy;
+        }
+
+        /// <summary>The question of that ID in any of the groups; null when none has it.</summary>
+        public Question FindQuestion(Guid questionID)
+        {
+            foreach (QuestionGroup group in this)
+            {
+                Question question = group.Questions.Find(q => q.QuestionID == questionID);
+                if (question != null)
+                {
+                    return question;
+                }
+            }
+            return null;
         }
     }
 }

@@ -19,5 +19,21 @@ namespace WeltaRia
                 copy.Add(question.Clone());
             return copy;
         }
+
+        /// <summary>Adds the questions of other that this list does not hold (by ID).</summary>
+        public void Merge(QuestionList other)
+        {
+            if (other == null)
+            {
+                return;
+            }
+            foreach (Question question in other)
+            {
+                if (!Exists(q => q.QuestionID == question.QuestionID))
+                {
+                    Add(question);
+                }
+            }
+        }
     }
 }

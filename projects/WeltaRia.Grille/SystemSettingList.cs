@@ -1,7 +1,14 @@
+using System;
+using System.Collections;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+using System.Collections.Generic;
+
 namespace WeltaRia
 {
     /// <summary>A window set's system settings.</summary>
-    public class SystemSettingList
+    public class SystemSettingList : List<SystemSetting>
     {
     }
 }

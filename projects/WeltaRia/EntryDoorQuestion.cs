@@ -1,7 +1,20 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
 namespace WeltaRia
 {
     /// <summary>A question assigned to an entry door group.</summary>
     public class EntryDoorQuestion
     {
+
+        public Guid Id { get; set; }
+
+        public EntryDoorQuestionCategories Category { get; set; }
+
+        public bool MainGlass { get; set; }
     }
 }

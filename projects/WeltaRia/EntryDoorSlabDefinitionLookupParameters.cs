@@ -1,7 +1,28 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
 namespace WeltaRia
 {
     /// <summary>What an entry door slab definition is looked up by.</summary>
     public class EntryDoorSlabDefinitionLookupParameters
     {
+
+        public EntryDoorGroupSizeType GroupSizeType { get; set; }
+
+        public int GroupId { get; set; }
+
+        public string CallWidth { get; set; }
+
+        public string CallHeight { get; set; }
+
+        /// <summary>The cache key of the lookup.</summary>
+        public string GetKey()
+        {
+            return string.Join("|", GroupId, CallWidth, CallHeight, GroupSizeType);
+        }
     }
 }

@@ -1,7 +1,14 @@
+using System.Collections;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+using System;
+using System.Collections.Generic;
+
 namespace WeltaRia
 {
     /// <summary>The limitation values of a series, product type and shape.</summary>
-    public class LimitationValueList
+    public class LimitationValueList : List<LimitationValue>
     {
     }
 }

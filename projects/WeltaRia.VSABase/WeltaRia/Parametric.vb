@@ -4,7 +4,8 @@ Namespace Global.WeltaRia
     ''' A parametric drawing (GothicEyebrow, TripleSlider...): the named parameters a PK library
     ''' sets, and the glass list it fills as it draws its layers.
     ''' </summary>
-    Public MustInherit Class Parametric
+    Public Class Parametric
+        Inherits AParametric
 
         Public Property glass As GlassList
 
@@ -18,8 +19,10 @@ Namespace Global.WeltaRia
             m_AL(Name) = parameter
         End Sub
 
-        ''' <summary>Appends the drawing's layers to oALLayers and returns its loose primes.</summary>
-        Public MustOverride Function DrawMeLayers(ByRef oALLayers As ArrayList) As ArrayList
+        ''' <summary>Appends the drawing's layers to oALLayers and returns its loose primes; the generic parametric has none.</summary>
+        Public Overridable Function DrawMeLayers(ByRef oALLayers As ArrayList) As ArrayList
+            Return New ArrayList()
+        End Function
 
     End Class
 

@@ -1,17 +1,18 @@
 Namespace Global.WeltaRia
 
     ''' <summary>
-    ''' The base of a product's wrapping class (WRAP1): its question groups, and the library
-    ''' object the program hands in, through which the wrapping's hooks run.
+    ''' The base of a product's wrapping class (WRAP1), and the generic wrapping the data access
+    ''' makes when the PK has none: its question groups, and the library object the program hands
+    ''' in, through which the wrapping's hooks run. The generic one draws and changes nothing.
     ''' </summary>
-    Public MustInherit Class VSAWrapping
+    Public Class VSAWrapping
         Inherits AVSAWrapping
 
-        Public Property LibraryObject As AVSALibrary
+        Public Overridable Sub DrawMe()
+        End Sub
 
-        Public MustOverride Sub DrawMe()
-
-        Public MustOverride Sub QuestionChangeLogic(ByVal changedquestion As Question, ByVal origquestion As Question)
+        Public Overridable Sub QuestionChangeLogic(ByVal changedquestion As Question, ByVal origquestion As Question)
+        End Sub
 
     End Class
 

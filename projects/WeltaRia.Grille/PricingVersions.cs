@@ -1,4 +1,4 @@
-namespace WeltaRia.Data
+namespace WeltaRia
 {
     /// <summary>The pricing rules a brand's data access prices with.</summary>
     public enum PricingVersions

@@ -1,0 +1,17 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex.ProductGroups;
+
+namespace TormeVex.ConfiguratorAndEditor
+{
+    /// <summary>A tag of a product tree node that the user's security hides.</summary>
+    public class TreeTag
+    {
+
+        public string Name { get; set; }
+
+        public string Value { get; set; }
+    }
+}

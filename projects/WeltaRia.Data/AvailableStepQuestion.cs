@@ -1,0 +1,26 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia.Data
+{
+    /// <summary>A question of a step.</summary>
+    public class AvailableStepQuestion
+    {
+        public AvailableStepQuestion(int questionID, AvailableStepQuestionTypes questionType, string backendName, int displayOrder)
+        {
+            QuestionID = questionID;
+            QuestionType = questionType;
+            BackendName = backendName;
+            DisplayOrder = displayOrder;
+        }
+
+        public int QuestionID { get; }
+        public AvailableStepQuestionTypes QuestionType { get; }
+        public string BackendName { get; }
+        public int DisplayOrder { get; }
+    }
+}

@@ -1,0 +1,17 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia.Data
+{
+    /// <summary>The window set the user asked for is hidden by the product filters.</summary>
+    public class FilteredWindowsetException : System.Exception
+    {
+        public FilteredWindowsetException(string message) : base(message)
+        {
+        }
+    }
+}

@@ -1,0 +1,25 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia.Data
+{
+    /// <summary>A node of a window set's image overlay tree.</summary>
+    public class ImageOverlayTreeNode
+    {
+
+        public int ID { get; set; }
+
+        public string Name { get; set; }
+
+        public InTreeTypes TreeType { get; private set; }
+
+        public void SetTreeType(InTreeTypes treeType)
+        {
+            TreeType = treeType;
+        }
+    }
+}

@@ -1,0 +1,22 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia.Data
+{
+    /// <summary>A machine of a work center.</summary>
+    public class Machine
+    {
+
+        public int GroupID { get; set; }
+
+        public int MachineID { get; set; }
+
+        public string GroupName { get; set; }
+
+        public string MachineName { get; set; }
+    }
+}

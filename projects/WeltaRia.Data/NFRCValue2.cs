@@ -1,7 +1,0 @@
-namespace WeltaRia.Data
-{
-    /// <summary>An NFRC value of a group.</summary>
-    public class NFRCValue2
-    {
-    }
-}

@@ -1,0 +1,7 @@
+namespace WeltaRia.Data
+{
+    /// <summary>The role of a nomenclature version.</summary>
+    public enum NomenclatureRoles
+    {
+    }
+}

@@ -1,0 +1,22 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia.Data
+{
+    /// <summary>A window set a nomenclature search found.</summary>
+    public class NomenclatureSearchResult
+    {
+
+        public string WindowSetName { get; set; }
+
+        public int WindowSetID { get; set; }
+
+        public string Description { get; set; }
+
+        public int BrandID { get; set; }
+    }
+}

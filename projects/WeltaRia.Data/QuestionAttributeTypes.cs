@@ -1,0 +1,8 @@
+namespace WeltaRia.Data
+{
+    /// <summary>The kinds of question attribute list.</summary>
+    public enum QuestionAttributeTypes
+    {
+        PKAttribute
+    }
+}

@@ -1,7 +1,0 @@
-namespace WeltaRia.Data
-{
-    /// <summary>The warranties a brand offers.</summary>
-    public class WarrantyList
-    {
-    }
-}

@@ -1,0 +1,20 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia.Data
+{
+    /// <summary>A product tree node that stands for a window set.</summary>
+    public class WindowSetTreeNode : NormalTreeNode
+    {
+
+        public FilteringTypes FilterType { get; set; }
+
+        public TormeVex.ProductGroups.clsProductGroup ActiveProductGroup { get; set; }
+
+        public int WindowSetID { get; set; }
+    }
+}

@@ -1,0 +1,18 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia
+{
+    /// <summary>An answer with an integer ID.</summary>
+    public class AnswerInt : Answer
+    {
+
+        public int AnswerID { get; set; }
+
+        public int IntID { get; set; }
+    }
+}

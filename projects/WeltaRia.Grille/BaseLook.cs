@@ -1,0 +1,20 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia
+{
+    /// <summary>A base look built when the PK library constructs none.</summary>
+    public class BaseLook : ABaseLook
+    {
+        public BaseLook(ConstructBaseLookParameters parameters)
+        {
+            Parameters = parameters;
+        }
+
+        public ConstructBaseLookParameters Parameters { get; }
+    }
+}

@@ -1,0 +1,20 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia
+{
+    /// <summary>A call width of a unit with its call heights.</summary>
+    public class CallWidthToCallHeight
+    {
+
+        public System.Guid HeightAnswerID { get; set; }
+
+        public System.Guid WidthAnswerID { get; set; }
+
+        public bool MeetsEgress { get; set; }
+    }
+}

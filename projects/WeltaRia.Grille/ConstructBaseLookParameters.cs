@@ -1,0 +1,25 @@
+using System.IO;
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia
+{
+    /// <summary>What a PK library builds a base look from.</summary>
+    public class ConstructBaseLookParameters
+    {
+
+        public List<Ratio> PossibleRatios { get; set; }
+
+        public int BaseLookId { get; set; }
+
+        public int UnitCount { get; set; }
+
+        public string Name { get; set; }
+
+        public LookConfigurations Configuration { get; set; }
+    }
+}

@@ -1,0 +1,31 @@
+using System.IO;
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia
+{
+    /// <summary>What a PK library builds a look from.</summary>
+    public class ConstructLookParameters
+    {
+
+        public List<Ratio> PossibleRatios { get; set; }
+
+        public int LookId { get; set; }
+
+        public LookConfigurations Configuration { get; set; }
+
+        public float MinWidth { get; set; }
+
+        public float MaxWidth { get; set; }
+
+        public float MinHeight { get; set; }
+
+        public float MaxHeight { get; set; }
+
+        public List<ABaseLook> BaseLooks { get; set; }
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>The kinds of daylight opening offset.</summary>
+    public enum DaylightOpeningOffsetType
+    {
+    }
+}

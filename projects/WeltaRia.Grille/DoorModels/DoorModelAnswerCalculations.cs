@@ -1,0 +1,7 @@
+namespace WeltaRia.DoorModels
+{
+    /// <summary>How a door model preset's answer is calculated.</summary>
+    public enum DoorModelAnswerCalculations
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia.DoorModels
+{
+    /// <summary>The dimensions of a door model.</summary>
+    public enum DoorModelDimensions
+    {
+    }
+}

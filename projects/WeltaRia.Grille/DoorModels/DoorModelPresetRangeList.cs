@@ -1,0 +1,14 @@
+using System;
+using System.Collections;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+using System.Collections.Generic;
+
+namespace WeltaRia.DoorModels
+{
+    /// <summary>The size ranges of a door model preset.</summary>
+    public class DoorModelPresetRangeList : List<DoorModelPresetRange>
+    {
+    }
+}

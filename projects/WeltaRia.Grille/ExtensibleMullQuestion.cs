@@ -1,0 +1,20 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia
+{
+    /// <summary>A question of an extensible mull option.</summary>
+    public class ExtensibleMullQuestion : Question
+    {
+
+        public bool CallQuestionChangeLogic { get; set; }
+
+        public int IntQuestionID { get; set; }
+
+        public int MullOptionID { get; set; }
+    }
+}

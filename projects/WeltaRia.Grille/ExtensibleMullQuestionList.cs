@@ -1,0 +1,14 @@
+using System;
+using System.Collections;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+using System.Collections.Generic;
+
+namespace WeltaRia
+{
+    /// <summary>The questions of an extensible mull.</summary>
+    public class ExtensibleMullQuestionList : List<ExtensibleMullQuestion>
+    {
+    }
+}

@@ -1,0 +1,8 @@
+namespace WeltaRia
+{
+    /// <summary>The kinds of layout question of a window set.</summary>
+    public enum LayoutQuestionTypes
+    {
+        Standard
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>The kinds of limitation value.</summary>
+    public enum LimitationTypes
+    {
+    }
+}

@@ -1,0 +1,20 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia
+{
+    /// <summary>A stained-glass metal material.</summary>
+    public class MetalMaterial
+    {
+
+        public int ID { get; set; }
+
+        public string Name { get; set; }
+
+        public string Description { get; set; }
+    }
+}

@@ -1,0 +1,35 @@
+using System.IO;
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia
+{
+    /// <summary>An option of an extensible mull.</summary>
+    public class MullOption
+    {
+
+        public FilteringTypes FilterType { get; set; }
+
+        public List<Guid> MullValueIDs { get; set; }
+
+        public MullOrientations Orientation { get; set; }
+
+        public TormeVex.ProductGroups.clsProductGroup ActiveProductGroup { get; set; }
+
+        public bool Visible { get; set; }
+
+        public int MullID { get; set; }
+
+        public string BackendName { get; set; }
+
+        public string DisplayName { get; set; }
+
+        public string HelpDescription { get; set; }
+
+        public string HelpImage { get; set; }
+    }
+}

@@ -1,0 +1,11 @@
+namespace WeltaRia
+{
+    /// <summary>How a mull question is answered.</summary>
+    public enum MullQuestionTypes
+    {
+        NumberEntry,
+        AnswerBased,
+        Float,
+        MCHoriz
+    }
+}

@@ -1,0 +1,18 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+using System.Collections;
+
+namespace WeltaRia
+{
+    /// <summary>Orders quick codes by their position in the product tree.</summary>
+    public class QuickCodeComparer : IComparer
+    {
+        public int Compare(object x, object y)
+        {
+            return ((QuickCode)x).TreeOrder.CompareTo(((QuickCode)y).TreeOrder);
+        }
+    }
+}

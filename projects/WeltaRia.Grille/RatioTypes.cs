@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>The kinds of ratio of a look.</summary>
+    public enum RatioTypes
+    {
+    }
+}

@@ -1,0 +1,27 @@
+using System.IO;
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia
+{
+    /// <summary>The questions of a standard group.</summary>
+    public class StandardGroupQuestions
+    {
+
+        public Guid GroupID { get; set; }
+
+        public List<Guid> Dimensions { get; } = new List<Guid>();
+
+        public List<Guid> Questions { get; } = new List<Guid>();
+
+        public List<Guid> WrapQuestions { get; } = new List<Guid>();
+
+        public List<StandardGrilleQuestion> GrilleAppQuestions { get; } = new List<StandardGrilleQuestion>();
+
+        public List<StandardGrilleQuestion> GrillePatternQuestions { get; } = new List<StandardGrilleQuestion>();
+    }
+}

@@ -1,0 +1,40 @@
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+using System;
+using System.Reflection;
+
+namespace WeltaRia
+{
+    /// <summary>The generic PK library, made when the PK has none: it runs its own public functions by name.</summary>
+    public class VSALibrary : AVSALibrary
+    {
+        public override object RunFunction(string FunctionName, params object[] Parameters)
+        {
+            MethodInfo method = GetType().GetMethod(FunctionName);
+            if (method == null)
+            {
+                throw new MissingMethodException(GetType().FullName, FunctionName);
+            }
+            return method.Invoke(this, Parameters);
+        }
+
+        /// <summary>Runs a function of a class of this library's assembly, made with no arguments.</summary>
+        public override object RunPKLibraryClassFunction(int LibraryID, string ClassName, string FunctionName, params object[] Parameters)
+        {
+            Type type = GetType().Assembly.GetType(ClassName) ?? GetType().Assembly.GetType(GetType().Namespace + "." + ClassName);
+            if (type == null)
+            {
+                throw new TypeLoadException(ClassName);
+            }
+            MethodInfo method = type.GetMethod(FunctionName);
+            if (method == null)
+            {
+                throw new MissingMethodException(ClassName, FunctionName);
+            }
+            return method.Invoke(method.IsStatic ? null : Activator.CreateInstance(type), Parameters);
+        }
+    }
+}

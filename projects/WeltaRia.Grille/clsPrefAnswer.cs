@@ -1,0 +1,20 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
+namespace WeltaRia
+{
+    /// <summary>An answer of a preference question.</summary>
+    public class clsPrefAnswer
+    {
+
+        public bool Visible { get; set; }
+
+        public float Value { get; set; }
+
+        public string Name { get; set; }
+    }
+}
