@@ -458,5 +458,22 @@ namespace WeltaRia.Data
         /// When Keyword Search is enabled, client apps will not render any tiles in the product list UI that are not returned from this method.
         /// </remarks>
         HashSet<int> GetProductListTilesMatchingKeywordText(int productListId, string textToMatch);
+
+        /// <summary>The PK library object of the brand.</summary>
+        object GetLibrary();
+        ZALDETIA.User.clsUser UserObject { get; }
+        string WorkingPath { get; set; }
+        string OperatingPath { get; set; }
+        string AppDomainPrivatePath { get; set; }
+        object PKDataCache { set; }
+        PricingVersions PricingVersion { get; set; }
+        string AppPath { get; set; }
+        string AppMDBPath { get; set; }
+        string AppImagesPath { get; set; }
+        string ConfiguratorPath { get; set; }
+        string PKPath { get; set; }
+        string PKMDBPath { get; set; }
+        bool InSunRoomConfigurator { get; set; }
+        string ConfiguratorImagesPath { get; set; }
     }
 }

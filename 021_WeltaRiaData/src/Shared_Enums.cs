@@ -31,7 +31,9 @@ namespace WeltaRia.Data
 
 	NFRCRatingsStaging ,
 
-	NFRCRatingsRelease 
+	NFRCRatingsRelease ,
+
+	None
 
 	}  // NfrcRatingsTableTypes
 

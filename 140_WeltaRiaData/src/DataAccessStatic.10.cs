@@ -284,8 +284,8 @@ namespace WeltaRia.Data {
                     if (supportsStructuredInfoLinks) {
                         // Two sets of info-link columns are selected. The second uses the "_Child"
                         // suffix and is read into AnswerInfoLink below.
-                        sbSQL.Append(AddInfoLinksSelect(entityTableName: "tree"));
-                        sbSQL.Append(AddInfoLinksSelect(entityTableName: "tree", infoLinkNameOverrideSuffix: "_Child"));
+                        sbSQL.Append(AddInfoLinksSelect(Prefix: "tree"));
+                        sbSQL.Append(AddInfoLinksSelect(Prefix: "tree", sSuffix: "_Child"));
                     }
 
                     sbSQL.Append(" from Tree").AppendWithNoLock(providerType);

@@ -695,7 +695,7 @@ namespace WeltaRia.Data
         /// backend name. The question link is taken from the same version, through NQTA.VersionID =
         /// NV.ID.
         /// </summary>
-        internal static System.Collections.Generic.Dictionary<int, NomenclatureTreeNodeAnswerGroups> GetTreeNodesToAnswerIDsForVersion(string backendName, IDbConnection connection, DataProviderType? providerType)
+        internal static System.Collections.Generic.Dictionary<int, NomenclatureTreeNodeAnswerGroups> GetTreeNodesToAnswerIDsForVersion(string backendName, IDbConnection connection, DataProviderType? providerType = null)
         {
             var result = new System.Collections.Generic.Dictionary<int, NomenclatureTreeNodeAnswerGroups>();
             using (IDbCommand command = connection.CreateCommand())

@@ -157,7 +157,7 @@ namespace WeltaRia.Data
             }
         }
 
-        internal static void LogPKCacheClassAdd(PKDLLTypes dllType, string dllID, object cachedObj, ParadigmPlusAppConfig config, int brandID, Int32 mruNumber)
+        internal static void LogPKCacheClassAdd(PKDLLTypes dllType, string dllID, object cachedObj, ParadigmPlusAppConfig config, int brandID, Int32 mruNumber = -1)
         {
             if ((config.LogPKCacheUsage & PKCacheLogLevels.ClassesAddedToTheCache) == PKCacheLogLevels.ClassesAddedToTheCache)
             {

@@ -108,7 +108,7 @@ namespace WeltaRia.Data
 					// cannot escape the AND chain. Selecting None also matches rows where
 					// ProductConfigurationID is NULL, and None's own value stays in the IN list.
 					sql += "(";
-					if (ProductConfigurations.Contains(ParadigmPlus.ProductConfigurations.None))
+					if (ProductConfigurations.Contains(WeltaRia.ProductConfigurations.None))
 					{
 						sql += "ProductConfigurationID IS NULL OR ";
 					}

@@ -848,7 +848,7 @@ namespace WeltaRia.Data {
 						// DefinesStandard is stored as a number. Only 1 counts as true, and any
 						// other value, including 2, reads as false. A null value would throw here.
 						dim.DefinesStandard = Convert.ToInt32(oReader["DefinesStandard"]) == 1;
-						((TormeVex.ZALDETIAArrayList3)dims).Add(dim);
+						dims.Add(dim);
 					} // while
 				}
 			} // using
@@ -874,7 +874,7 @@ namespace WeltaRia.Data {
 			using (System.Data.Common.DbCommand oCommand = DBFactory.GetCommand(m_ProviderType, SQLCommand, pplusConn)) {
 				using (System.Data.Common.DbDataReader oReader = (System.Data.Common.DbDataReader)oCommand.ExecuteReader()) {
 					while (oReader.Read()) {
-						((TormeVex.ZALDETIAArrayList3)dims).Add(LoadDimensionReader(oReader, TranslationTables.eWSDimensionTranslations, false));
+						dims.Add(LoadDimensionReader(oReader, TranslationTables.eWSDimensionTranslations, false));
 					}
 				}
 			} // using
@@ -899,7 +899,7 @@ namespace WeltaRia.Data {
 			using (System.Data.Common.DbCommand oCommand = DBFactory.GetCommand(m_ProviderType, SQLCommand, pplusConn)) {
 				using (System.Data.Common.DbDataReader oReader = (System.Data.Common.DbDataReader)oCommand.ExecuteReader()) {
 					while (oReader.Read()) {
-						((TormeVex.ZALDETIAArrayList3)dims).Add(LoadDimensionReader(oReader, TranslationTables.eWGDimensionTranslations, false));
+						dims.Add(LoadDimensionReader(oReader, TranslationTables.eWGDimensionTranslations, false));
 					} // while
 				}
 			} // using

@@ -685,7 +685,7 @@ namespace WeltaRia.Data
 
             using (var cmd = DBFactory.GetCommand(m_ProviderType))
             {
-                cmd.Connection = pplusConn;
+                cmd.Connection = (System.Data.Common.DbConnection)pplusConn;
                 // This query finds the nearest grid point at or above both width and height, the
                 // upper corner. Despite their names, greatestMinWidth and greatestMinHeight hold
                 // that corner's width and height, and potentialPrice4 holds its price. With no

@@ -24,7 +24,7 @@ namespace WeltaRia.Data
         {
             lock (this.m_oLocker)
             {
-                DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, this.m_cTracePrefix, "GetGrilleEngine");
+                DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, m_cTracePrefix, "GetGrilleEngine");
                 AGrilleEngine generalObject = this.GetGrilleEngineClass();
                 generalObject.ParadigmPlusAppConfig = this.m_oAppConfig;
                 generalObject.RemoteMode = false;
@@ -63,7 +63,7 @@ namespace WeltaRia.Data
             object generalObject;
             lock (this.m_oLocker)
             {
-                DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, this.m_cTracePrefix, "GetWindow");
+                DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, m_cTracePrefix, "GetWindow");
                 bool productGroupDates = (this.m_oAppConfig != null) && this.m_oAppConfig.UseProductGroupDates;
                 ProductGroupKey wpgDate = productGroupDates ? new ProductGroupKey() : null;
                 PKCachedData pKDataCache = DataAccessStatic.GetPKDataCache(this.m_oPKDataCache, this.m_iCurrentBrandID);
@@ -323,7 +323,7 @@ namespace WeltaRia.Data
             object generalObject;
             lock (this.m_oLocker)
             {
-                DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, this.m_cTracePrefix, "GetGrillePattern");
+                DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, m_cTracePrefix, "GetGrillePattern");
                 // An OnDemandConnection wrapper is passed down in place of the raw connection.
                 OnDemandConnection connection = new OnDemandConnection(this.pplusConn);
                 generalObject = DataAccessStatic.GetGrillePattern(GPI, WID, WSID, this.m_oAppConfig, this.UsedProductGroupObjectFilterTypes, this, this.m_oPKDataCache, this.m_eCurrentSchemaVersion, false, connection, this.m_bEnableTranslator, this.m_oTranslator, this.cnvList, this.sSecurityXML, this.oClientInfo, this.ppl, this.m_ahPropertyBag, this.m_oProductGroupHelper, this.ProductGroups, this.m_gClientID, this.m_sBizSegmentCode, this.ePKDataMethod, new DataProviderType?(this.m_ProviderType), this.CentralizedProductFilterRules);
@@ -343,7 +343,7 @@ namespace WeltaRia.Data
             object generalObject;
             lock (this.m_oLocker)
             {
-                DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, this.m_cTracePrefix, "GetGrilleApp");
+                DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, m_cTracePrefix, "GetGrilleApp");
                 OnDemandConnection connection = new OnDemandConnection(this.pplusConn);
                 generalObject = DataAccessStatic.GetGrilleApp(GAI, WID, WSID, this.m_oAppConfig, this.UsedProductGroupObjectFilterTypes, this.m_oPKDataCache, this, this.m_eCurrentSchemaVersion, connection, this.m_bEnableTranslator, this.m_oTranslator, this.m_oProductGroupHelper, this.m_gClientID, this.m_sBizSegmentCode, this.ePKDataMethod, false, this.cnvList, this.sSecurityXML, this.oClientInfo, this.ppl, this.m_ahPropertyBag, new DataProviderType?(this.m_ProviderType), this.CentralizedProductFilterRules);
                 DataAccessTraceHelper.EndDebugTrace(this.m_oAppConfig);
@@ -389,7 +389,7 @@ namespace WeltaRia.Data
         /// </summary>
         private SystemSettingList GetWindowSystemSettings(int WID)
         {
-            DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, this.m_cTracePrefix, "GetWindowSystemSettings");
+            DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, m_cTracePrefix, "GetWindowSystemSettings");
             SystemSettingList windowSystemSettingList = null;
             string sql = "select * from WindowSystemSettings where WindowID = " + WID.ToString();
             using (DbCommand comm = DBFactory.GetCommand(this.m_ProviderType, sql, this.pplusConn))
@@ -420,7 +420,7 @@ namespace WeltaRia.Data
 
         private void LoadWindowQuestions(AWindow window)
         {
-            DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, this.m_cTracePrefix, "LoadWindowQuestions");
+            DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, m_cTracePrefix, "LoadWindowQuestions");
             DataAccessStatic.LoadWindowQuestions(window, this.pplusConn, this.m_eCurrentSchemaVersion, this.m_bEnableTranslator, this.m_oTranslator, false, this.m_oAppConfig);
             DataAccessTraceHelper.EndDebugTrace(this.m_oAppConfig);
         }
@@ -445,7 +445,7 @@ namespace WeltaRia.Data
             DataAccessStatic.RunCachedLookup<float>(this.m_oCache, this.m_oCacheSettings, DataAccessCacheTimeToLiveSettings.CacheTypes.GlobalSystemSetting, Name, delegate {
                 lock (this.m_oLocker)
                 {
-                    DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, this.m_cTracePrefix, "GetGlobalSystemSetting");
+                    DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, m_cTracePrefix, "GetGlobalSystemSetting");
                     try
                     {
                         return DataAccessStatic.GetGlobalSystemSetting(Name, this.pplusConn);
@@ -466,7 +466,7 @@ namespace WeltaRia.Data
             Mull mull;
             lock (this.m_oLocker)
             {
-                DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, this.m_cTracePrefix, "GetWindowSetMullByOrientation");
+                DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, m_cTracePrefix, "GetWindowSetMullByOrientation");
                 ZALDETIACacheGeneric<int, Mull> MullCache = (Orientation == MullOrientations.Horizontal) ? this.m_HMullCache : this.m_VMullCache;
                 mull = MullCache.GetData(WSID);
                 if (mull == null)
@@ -563,7 +563,7 @@ namespace WeltaRia.Data
             AParametric oParametric;
             lock (this.m_oLocker)
             {
-                DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, this.m_cTracePrefix, "GetParametric");
+                DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, m_cTracePrefix, "GetParametric");
                 oParametric = null;
                 PKCachedData pKDataCache = DataAccessStatic.GetPKDataCache(this.m_oPKDataCache, this.m_iCurrentBrandID);
                 if (!this.CreatingPKCache && ((pKDataCache != null) && ((Class != null) && pKDataCache.ParametricCacheClass.ContainsKey(Class))))
@@ -673,7 +673,7 @@ namespace WeltaRia.Data
             int baseLeadTime;
             lock (this.m_oLocker)
             {
-                DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, this.m_cTracePrefix, "GetBaseLeadTime");
+                DataAccessTraceHelper.AddDebugTrace(this.m_oAppConfig, m_cTracePrefix, "GetBaseLeadTime");
                 baseLeadTime = 0;
                 string sql = "select leadtime from common";
                 using (DbCommand comm = DBFactory.GetCommand(this.m_ProviderType, sql, this.pplusConn))

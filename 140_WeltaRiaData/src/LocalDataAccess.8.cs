@@ -166,7 +166,7 @@ namespace WeltaRia.Data
 			return CommonDLL;
 		}//end method
 
-		public object GetMullWindowGroup(int WrapID, int WID, int WSID)
+		public object GetMullWindowGroup(int WrapID, int WID = 0, int WSID = 0)
 		{
             lock(m_oLocker)
             {

@@ -178,7 +178,7 @@ namespace WeltaRia.Data
 		/// Returns type 1 window set standards from windowsetstandards, then type 2 standards from
 		/// windowsetstandards2 that are not in any of the excluded groups.
 		/// </summary>
-		public ZALDETIAArrayList3 GetAllWindowSetStandards(int WSID, ZALDETIAArrayList ExcludedGroups)
+		public ZALDETIAArrayList3 GetAllWindowSetStandards(int WSID, ZALDETIAArrayList ExcludedGroups = null)
 		{
 			lock (m_oLocker)
 			{

@@ -461,7 +461,7 @@ namespace WeltaRia.Data
             {
                 if (useProductGroupDates)
                 {
-                    m_ProductGroups = m_oProductGroupHelper.GetAllProductGroups(pplusConn, oClientInfo.ClientID, true, ref m_ProductGroupsByName, ref m_UsedProductGroupObjectFilterTypes, false, m_eCurrentSchemaVersion);
+                    m_ProductGroups = m_oProductGroupHelper.GetAllProductGroups(pplusConn, oClientInfo.ClientID, true, out m_ProductGroupsByName, out m_UsedProductGroupObjectFilterTypes, false, m_eCurrentSchemaVersion);
                 }
                 else
                 {

@@ -33,12 +33,12 @@ namespace WeltaRia.Data
 
                 CmdString = "GetAllWindowStandards";
 
-                oParameters.Add(new SqlParameter("@WID", SqlDbType.Int, 0, ParameterDirection.Input, 0, 0, "WID", DataRowVersion.Default, WID));
-                oParameters.Add(new SqlParameter("@SeriesID", SqlDbType.Int, 0, ParameterDirection.Input, 0, 0, "SeriesID", DataRowVersion.Default, SeriesID));
-                oParameters.Add(new SqlParameter("@ProductTypeID", SqlDbType.Int, 0, ParameterDirection.Input, 0, 0, "ProductTypeID", DataRowVersion.Default, ProductTypeID));
-                oParameters.Add(new SqlParameter("@ShapeID", SqlDbType.Int, 0, ParameterDirection.Input, 0, 0, "ShapeID", DataRowVersion.Default, ShapeID));
-                oParameters.Add(new SqlParameter("@BaseProductTypeID", SqlDbType.Int, 0, ParameterDirection.Input, 0, 0, "BaseProductTypeID", DataRowVersion.Default, BaseProductTypeID));
-                oParameters.Add(new SqlParameter("@ProductConfigID", SqlDbType.Int, 0, ParameterDirection.Input, 0, 0, "ProductConfigID", DataRowVersion.Default, ProductConfigID));
+                oParameters.Add(new SqlParameter("@WID", SqlDbType.Int, 0, ParameterDirection.Input, false, 0, 0, "WID", DataRowVersion.Default, WID));
+                oParameters.Add(new SqlParameter("@SeriesID", SqlDbType.Int, 0, ParameterDirection.Input, false, 0, 0, "SeriesID", DataRowVersion.Default, SeriesID));
+                oParameters.Add(new SqlParameter("@ProductTypeID", SqlDbType.Int, 0, ParameterDirection.Input, false, 0, 0, "ProductTypeID", DataRowVersion.Default, ProductTypeID));
+                oParameters.Add(new SqlParameter("@ShapeID", SqlDbType.Int, 0, ParameterDirection.Input, false, 0, 0, "ShapeID", DataRowVersion.Default, ShapeID));
+                oParameters.Add(new SqlParameter("@BaseProductTypeID", SqlDbType.Int, 0, ParameterDirection.Input, false, 0, 0, "BaseProductTypeID", DataRowVersion.Default, BaseProductTypeID));
+                oParameters.Add(new SqlParameter("@ProductConfigID", SqlDbType.Int, 0, ParameterDirection.Input, false, 0, 0, "ProductConfigID", DataRowVersion.Default, ProductConfigID));
 
                 return GetAllWindowStandards(CmdString, oParameters, CommandType.StoredProcedure, pplusConn);
             }

@@ -703,7 +703,7 @@ namespace WeltaRia.Data
                     // Reached only when both caches miss, so the database is queried only then.
                     if (oParametric == null) //Try to get it from the DB, but no need to do this if we checked the cache above.
                     {
-                        if (m_eCurrentSchemaVersion >= SchemaVersion.Version40)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version40)
                         {
                             string sMoniker = "";
                             string getMonikerQuery = "dbo.GetMonikerForParametric";

@@ -35,7 +35,7 @@ namespace WeltaRia.Data
                         {
                             // The first argument is the int ID, so null here selects lookup by
                             // GUID.
-                            return DataAccessStatic.GetQuestionExtraFields(null, questionID, questionType, oConn: sqlConn);
+                            return DataAccessStatic.GetQuestionExtraFields(null, questionID, questionType, localDataProviderType: null, pplusConn: sqlConn);
                         }
                     });
             }
@@ -61,7 +61,7 @@ namespace WeltaRia.Data
                         {
                             // The second argument is the GUID, so null here selects lookup by int
                             // ID.
-                            return DataAccessStatic.GetQuestionExtraFields(questionIntID, null, questionType, oConn: sqlConn);
+                            return DataAccessStatic.GetQuestionExtraFields(questionIntID, null, questionType, localDataProviderType: null, pplusConn: sqlConn);
                         }
                     });
             }

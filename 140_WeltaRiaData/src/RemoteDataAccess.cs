@@ -160,7 +160,7 @@ namespace WeltaRia.Data
                 {
                     // The helper fills the by-name dictionary and the used filter types through
                     // ref arguments, so all three fields come from one load.
-                    m_ProductGroups = m_oProductGroupHelper.GetAllProductGroups(conn, oClientInfo.ClientID, true, ref m_ProductGroupsByName, ref m_UsedProductGroupObjectFilterTypes,
+                    m_ProductGroups = m_oProductGroupHelper.GetAllProductGroups(conn, oClientInfo.ClientID, true, out m_ProductGroupsByName, out m_UsedProductGroupObjectFilterTypes,
                         true, m_eCurrentSchemaVersion);
                 }
             }

@@ -5,6 +5,7 @@ namespace TormeVex
     {
         Undefined = 0,
         Imperial = 1,
-        Metric = 2
+        Metric = 2,
+        ImperialVeronaType = 3
     }
 }

@@ -22,6 +22,18 @@ namespace TormeVex
         }
 
         /// <summary>The bytes of the single entry, for binary data.</summary>
+        /// <summary>Zips bytes (an image) as the one entry.</summary>
+        public static byte[] ZipData(byte[] data)
+        {
+            using (ZipFile zip = new ZipFile())
+            using (MemoryStream output = new MemoryStream())
+            {
+                zip.AddEntry(EntryName, data);
+                zip.Save(output);
+                return output.ToArray();
+            }
+        }
+
         public static byte[] UnZipDataByte(byte[] data)
         {
             using (ZipFile zip = ZipFile.Read(new MemoryStream(data)))

@@ -11,7 +11,7 @@ namespace WeltaRia.Data
     public class AlternateDescriptions
     {
 
-        public int TreeID { get; set; }
+        public int? TreeID { get; set; }
 
         public int WindowSetID { get; set; }
 

@@ -13,7 +13,7 @@ namespace WeltaRia.Data
 
         public byte[] Icon { get; set; }
 
-        public int Enabled { get; set; }
+        public bool Enabled { get; set; }
 
         public int NomenclatureID { get; set; }
 

@@ -10,7 +10,7 @@ namespace WeltaRia.Data
     /// <summary>A question of a step.</summary>
     public class AvailableStepQuestion
     {
-        public AvailableStepQuestion(int questionID, AvailableStepQuestionTypes questionType, string backendName, int displayOrder)
+        public AvailableStepQuestion(string questionID, AvailableStepQuestionTypes questionType, string backendName, int displayOrder)
         {
             QuestionID = questionID;
             QuestionType = questionType;
@@ -18,7 +18,7 @@ namespace WeltaRia.Data
             DisplayOrder = displayOrder;
         }
 
-        public int QuestionID { get; }
+        public string QuestionID { get; }
         public AvailableStepQuestionTypes QuestionType { get; }
         public string BackendName { get; }
         public int DisplayOrder { get; }

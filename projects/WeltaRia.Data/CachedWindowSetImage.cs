@@ -8,7 +8,7 @@ using TormeVex.ProductGroups;
 namespace WeltaRia.Data
 {
     /// <summary>A window set's images as cached.</summary>
-    public class CachedWindowSetImage
+    public class CachedWindowSetImage : WeltaRia.IInfoLinkEntity
     {
 
         public byte[] ImageBytes { get; set; }

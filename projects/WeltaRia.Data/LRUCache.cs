@@ -1,14 +1,15 @@
-using System;
-using System.Collections;
 using System.Collections.Generic;
-using System.IO;
-using TormeVex;
-using TormeVex.ProductGroups;
 
 namespace WeltaRia.Data
 {
-    /// <summary>A cache of values by key that keeps the most recently used.</summary>
+    /// <summary>A cache of values by text key (the server data access's global attributes); a copy starts with the same entries.</summary>
     public class LRUCache<T>
     {
+        private readonly Dictionary<string, T> m_dctData = new Dictionary<string, T>();
+
+        public LRUCache(LRUCache<T> other)
+        {
+            m_dctData = new Dictionary<string, T>(other.m_dctData);
+        }
     }
 }

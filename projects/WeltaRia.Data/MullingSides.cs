@@ -4,6 +4,8 @@ namespace WeltaRia.Data
     public enum MullingSides
     {
         mInside,
-        mOutside
+        mOutside,
+        Left,
+        Right
     }
 }

@@ -24,5 +24,24 @@ namespace WeltaRia.Data
         public Dictionary<string, NFRCFields> NameToTypeMapping { get; } = new Dictionary<string, NFRCFields>();
 
         public Dictionary<NFRCFields, string> TypeToNameMapping { get; } = new Dictionary<NFRCFields, string>();
+
+        public NFRCRatingsDynamicTableColumnMappings()
+        {
+        }
+
+        /// <summary>The mappings of the table's columns named after NFRC fields, for the table of that type.</summary>
+        public NFRCRatingsDynamicTableColumnMappings(IEnumerable<string> columns, NFRCRatingsTableTypes tableType)
+        {
+            NFRCRatingsTableType = tableType;
+            foreach (string column in columns)
+            {
+                NFRCFields field;
+                if (Enum.TryParse(column, true, out field))
+                {
+                    NameToTypeMapping[column] = field;
+                    TypeToNameMapping[field] = column;
+                }
+            }
+        }
     }
 }

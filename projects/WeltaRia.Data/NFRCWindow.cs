@@ -20,5 +20,21 @@ namespace WeltaRia.Data
         public int BaseProductTypeID { get; set; }
 
         public int ProductConfigurationID { get; set; }
+
+        /// <summary>The unit's series, product type, shape, base product type and configuration.</summary>
+        public NFRCWindow(AWindow window)
+        {
+            SeriesID = window.SeriesID;
+            ProductTypeID = window.ProductTypeID;
+            ShapeID = window.ShapeID;
+            BaseProductTypeID = window.BaseProductTypeID;
+            ProductConfigurationID = window.ProductConfigurationID;
+        }
+
+        /// <summary>The key the unit's NFRC values are kept under.</summary>
+        public override string ToString()
+        {
+            return string.Join("_", SeriesID, ProductTypeID, ShapeID, BaseProductTypeID, ProductConfigurationID);
+        }
     }
 }

@@ -11,7 +11,7 @@ namespace WeltaRia.Data
     public class NomenclatureMappingRule
     {
 
-        public Guid NomenclatureAnswer { get; set; }
+        public QAPair NomenclatureAnswer { get; set; }
 
         public List<int> SeriesIDs { get; set; }
 

@@ -18,7 +18,7 @@ namespace WeltaRia.Data
         /// <summary>The position among its siblings.</summary>
         public int Order { get; set; }
         public TreeNode Parent { get; set; }
-        public List<TreeNode> Children { get; set; }
+        public System.Collections.ArrayList Children { get; set; }
         /// <summary>What the node stands for, such as its window set ID or tag text.</summary>
         public object Tag { get; set; }
         public int PartTreeNodeID { get; set; }

@@ -4,6 +4,7 @@ namespace WeltaRia.Data
     public enum TreeNodeType
     {
         Normal,
-        RetailGroup
+        RetailGroup,
+        WindowSet
     }
 }

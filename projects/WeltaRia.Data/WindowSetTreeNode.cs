@@ -8,7 +8,7 @@ using TormeVex.ProductGroups;
 namespace WeltaRia.Data
 {
     /// <summary>A product tree node that stands for a window set.</summary>
-    public class WindowSetTreeNode : NormalTreeNode
+    public class WindowSetTreeNode : NormalTreeNode, TormeVex.ProductGroups.ProductGroupInterface
     {
 
         public FilteringTypes FilterType { get; set; }

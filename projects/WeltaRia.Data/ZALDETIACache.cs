@@ -1,14 +1,16 @@
 using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex;
-using TormeVex.ProductGroups;
 
 namespace WeltaRia.Data
 {
-    /// <summary>A cache of objects by integer key.</summary>
-    public class ZALDETIACache
+    /// <summary>A data access's cache of objects (windows, parametrics) by integer key.</summary>
+    public class ZALDETIACache : ZALDETIACacheGeneric<int, object>
     {
+        public ZALDETIACache()
+        {
+        }
+
+        public ZALDETIACache(ZALDETIACache other) : base(other)
+        {
+        }
     }
 }

@@ -8,13 +8,13 @@ using System;
 namespace WeltaRia
 {
     /// <summary>A grille application (grille type) and its questions.</summary>
-    public abstract class AGrilleApp : AVSAObject
+    public abstract class AGrilleApp : AVSAObject, TormeVex.ProductGroups.ProductGroupInterface
     {
         public Guid ID { get; set; } = Guid.NewGuid();
         public int GAI { get; set; }
         public string DisplayName { get; set; }
         public bool Visible { get; set; } = true;
-        public QuestionList Questions { get; } = new QuestionList();
+        public QuestionList Questions { get; set; } = new QuestionList();
 
         /// <summary>Sets the application up for the window it was picked for.</summary>
         public abstract void Initialize();
@@ -75,6 +75,11 @@ namespace WeltaRia
         /// <summary>Sets up what the PK grille application reads from the database for window WID; a PK class adds its own.</summary>
         public virtual void InitDatabaseObjects(int WID)
         {
+        }
+
+        public AGrilleApp Clone()
+        {
+            return Clone(DataAccess);
         }
     }
 }

@@ -8,13 +8,13 @@ using System;
 namespace WeltaRia
 {
     /// <summary>A grille pattern and its questions, which each pane answers on its own copy.</summary>
-    public abstract class AGrillePattern : AVSAObject
+    public abstract class AGrillePattern : AVSAObject, TormeVex.ProductGroups.ProductGroupInterface
     {
         public Guid ID { get; set; } = Guid.NewGuid();
         public int GPI { get; set; }
         public string DisplayName { get; set; }
         public bool Visible { get; set; } = true;
-        public QuestionList Questions { get; } = new QuestionList();
+        public QuestionList Questions { get; set; } = new QuestionList();
 
         /// <summary>Sets the pattern up for the window it was picked for.</summary>
         public abstract void Initialize();
@@ -66,6 +66,11 @@ namespace WeltaRia
         /// <summary>Sets up what the PK grille pattern reads from the database for window WID; a PK class adds its own.</summary>
         public virtual void InitDatabaseObjects(int WID)
         {
+        }
+
+        public AGrillePattern Clone()
+        {
+            return Clone(DataAccess);
         }
     }
 }

@@ -20,5 +20,13 @@ namespace WeltaRia
         {
             return (AParametric)MemberwiseClone();
         }
+
+        /// <summary>A copy of the parametric for another PK library.</summary>
+        public virtual AParametric Clone(AVSALibrary libraryObject)
+        {
+            AParametric copy = (AParametric)MemberwiseClone();
+            copy.LibraryObject = libraryObject;
+            return copy;
+        }
     }
 }

@@ -11,6 +11,14 @@ namespace WeltaRia
 {
     public abstract class AVSAWrapping : AVSAObject
     {
+        /// <summary>A copy of the wrapping for another data access.</summary>
+        public virtual AVSAWrapping Clone(WeltaRia.Data.IDataAccess dataAccess)
+        {
+            AVSAWrapping copy = (AVSAWrapping)MemberwiseClone();
+            copy.DataAccess = dataAccess;
+            return copy;
+        }
+
         public QuestionGroupList QuestionGroups { get; set; } = new QuestionGroupList();
 
         public List<AWindow> Windows { get; } = new List<AWindow>();
@@ -23,6 +31,26 @@ namespace WeltaRia
         public virtual void TrackQuestionChange(Question question, float value, AnsweredBy answeredBy)
         {
             question.CurrentFloatValue = value;
+            question.AnsweredBy = answeredBy;
+        }
+
+        public virtual void TrackQuestionChange(Question question, string value, AnsweredBy answeredBy)
+        {
+            Answer answer = question.Answers.Find(a => a.BackendName == value);
+            if (answer != null)
+            {
+                question.CurrentAnswer = answer;
+            }
+            else
+            {
+                question.CurrentStringValue = value;
+            }
+            question.AnsweredBy = answeredBy;
+        }
+
+        public virtual void TrackQuestionChange(Question question, Answer answer, AnsweredBy answeredBy)
+        {
+            question.CurrentAnswer = answer;
             question.AnsweredBy = answeredBy;
         }
 

@@ -14,12 +14,12 @@ namespace WeltaRia
     public abstract class AWindow : AVSAObject
     {
         public Guid ID { get; set; } = Guid.NewGuid();
-        public QuestionGroupList QuestionGroups { get; } = new QuestionGroupList();
+        public QuestionGroupList QuestionGroups { get; set; } = new QuestionGroupList();
         public List<Glass> glass { get; } = new List<Glass>();
         public AGrilleApp Grilleapp { get; set; }
         public AGrillePattern Grillepattern { get; set; }
-        public List<AGrilleApp> AllGrilleApps { get; } = new List<AGrilleApp>();
-        public List<AGrillePattern> AllGrillePatterns { get; } = new List<AGrillePattern>();
+        public List<AGrilleApp> AllGrilleApps { get; set; } = new List<AGrilleApp>();
+        public List<AGrillePattern> AllGrillePatterns { get; set; } = new List<AGrillePattern>();
 
         public AGrilleApp GetGrilleApp(int GAI)
         {
@@ -55,7 +55,7 @@ namespace WeltaRia
 
         public string Moniker { get; set; }
 
-        public StandardList Standards { get; set; }
+        public ZALDETIAArrayList3 Standards { get; set; }
 
         /// <summary>Lets the PK window draw itself; a PK class draws.</summary>
         public virtual void DrawMe()
@@ -83,23 +83,26 @@ namespace WeltaRia
 
         public int EntryDoorGroupID { get; set; }
 
-        /// <summary>The call size answer of the given kind of dimension: the backend name of its current answer.</summary>
-        public virtual string GetCallSizeAnswer(MeasurementTypes measurementType, string currentAnswerBackendName)
+        /// <summary>The answer of that backend name of the window's dimension of the given kind; null when there is none.</summary>
+        public virtual Answer GetCallSizeAnswer(MeasurementTypes measurementType, string answerBackendName)
         {
-            return currentAnswerBackendName;
+            Dimension dimension = Dimensions == null ? null : Dimensions.FindByType(measurementType);
+            return dimension == null ? null : dimension.Answers.Find(a => a.BackendName == answerBackendName);
         }
 
         public WeltaRia.Grille.AGrilleEngine GrilleEngine { get; set; }
 
         /// <summary>Answers a grille question with the answer of that name and records who answered it.</summary>
-        public virtual void SetGrilleQuestionToAnswer(Question question, string answerName, bool redraw, bool track, AnsweredBy answeredBy)
+        public virtual bool SetGrilleQuestionToAnswer(Question question, string answerName, bool redraw, bool track, AnsweredBy answeredBy)
         {
             Answer answer = question.Answers.Find(a => a.BackendName == answerName);
-            if (answer != null)
+            if (answer == null)
             {
-                question.CurrentAnswer = answer;
-                question.AnsweredBy = answeredBy;
+                return false;
             }
+            question.CurrentAnswer = answer;
+            question.AnsweredBy = answeredBy;
+            return true;
         }
 
         public WrappingQAGroup WrappingQAGroup { get; set; }
@@ -111,6 +114,35 @@ namespace WeltaRia
         public virtual object Clone()
         {
             return MemberwiseClone();
+        }
+
+        /// <summary>A copy of the window for another data access; deep is kept for the PK classes that copy more.</summary>
+        public virtual AWindow Clone(bool deep, WeltaRia.Data.IDataAccess dataAccess)
+        {
+            AWindow copy = (AWindow)MemberwiseClone();
+            copy.DataAccess = dataAccess;
+            return copy;
+        }
+
+        /// <summary>Answers a question with the answer of that backend name, or with the text as its value.</summary>
+        public virtual void TrackQuestionChange(Question question, string value, AnsweredBy answeredBy)
+        {
+            Answer answer = question.Answers.Find(a => a.BackendName == value);
+            if (answer != null)
+            {
+                question.CurrentAnswer = answer;
+            }
+            else
+            {
+                question.CurrentStringValue = value;
+            }
+            question.AnsweredBy = answeredBy;
+        }
+
+        public virtual void TrackQuestionChange(Question question, Answer answer, AnsweredBy answeredBy)
+        {
+            question.CurrentAnswer = answer;
+            question.AnsweredBy = answeredBy;
         }
 
         public DimensionGroup DimensionGroup { get; set; }
@@ -133,6 +165,11 @@ namespace WeltaRia
 
         /// <summary>Takes the answers of the given templates; a PK class applies them.</summary>
         public virtual void LoadFromTemplates(object templates)
+        {
+        }
+
+        /// <summary>Lets the PK window react to a change of its answers; a PK class adds its own.</summary>
+        public virtual void TrackQuestionChange()
         {
         }
     }

@@ -8,7 +8,7 @@ using System.Collections.Generic;
 namespace WeltaRia
 {
     /// <summary>A windowset of a window group: its windows and the wrappings that cover it.</summary>
-    public class AWindowset : AVSAObject
+    public class AWindowset : AVSAObject, TormeVex.ProductGroups.ProductGroupInterface
     {
         public int WSID { get; set; }
 
@@ -52,7 +52,7 @@ namespace WeltaRia
 
         public int TokenID { get; set; }
 
-        public TormeVex.ProductGroups.ProductGroupKey ActiveProductGroup { get; set; }
+        public TormeVex.ProductGroups.clsProductGroup ActiveProductGroup { get; set; }
 
         public TormeVex.ProductGroups.FilteringTypes FilterType { get; set; }
 
@@ -66,7 +66,7 @@ namespace WeltaRia
 
         public bool AllowCenterStack { get; set; }
 
-        public StandardList Standards { get; set; }
+        public ZALDETIAArrayList3 Standards { get; set; }
 
         public int AssociatedWID { get; set; }
 
@@ -81,6 +81,26 @@ namespace WeltaRia
         }
 
         /// <summary>Sets up what the PK window set reads from the database; a PK class adds its own.</summary>
+        public virtual void TrackDimensionChange(Dimension dimension, string value, AnsweredBy answeredBy)
+        {
+            Answer answer = dimension.Answers.Find(a => a.BackendName == value);
+            if (answer != null)
+            {
+                dimension.SetCurrentAnswerAndAnsweredBy(answer, answeredBy);
+                return;
+            }
+            float number;
+            if (float.TryParse(value, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out number))
+            {
+                dimension.SetValueAndAnsweredBy(number, answeredBy);
+            }
+        }
+
+        public virtual void TrackDimensionChange(Dimension dimension, float value, AnsweredBy answeredBy)
+        {
+            dimension.SetValueAndAnsweredBy(value, answeredBy);
+        }
+
         public virtual void InitDatabaseObjects()
         {
         }
@@ -90,13 +110,21 @@ namespace WeltaRia
         {
         }
 
-        public virtual object Clone()
+        public virtual AWindowset Clone()
         {
-            return MemberwiseClone();
+            return (AWindowset)MemberwiseClone();
         }
 
         public AWindowGroup ParentWindowGroup { get; set; }
 
         public string GroupName { get; set; }
+
+        /// <summary>A copy of the window set for another data access.</summary>
+        public virtual AWindowset Clone(WeltaRia.Data.IDataAccess dataAccess)
+        {
+            AWindowset copy = (AWindowset)MemberwiseClone();
+            copy.DataAccess = dataAccess;
+            return copy;
+        }
     }
 }

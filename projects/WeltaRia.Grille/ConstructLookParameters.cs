@@ -18,13 +18,13 @@ namespace WeltaRia
 
         public LookConfigurations Configuration { get; set; }
 
-        public float MinWidth { get; set; }
+        public float? MinWidth { get; set; }
 
-        public float MaxWidth { get; set; }
+        public float? MaxWidth { get; set; }
 
-        public float MinHeight { get; set; }
+        public float? MinHeight { get; set; }
 
-        public float MaxHeight { get; set; }
+        public float? MaxHeight { get; set; }
 
         public List<ABaseLook> BaseLooks { get; set; }
     }

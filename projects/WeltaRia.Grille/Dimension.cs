@@ -8,7 +8,7 @@ using TormeVex.ProductGroups;
 
 namespace WeltaRia
 {
-    public class Dimension
+    public class Dimension : TormeVex.ProductGroups.ProductGroupInterface, IInfoLinkEntity
     {
         public string BackendName { get; set; }
 
@@ -52,7 +52,7 @@ namespace WeltaRia
 
         public bool ShowAlternateUOM { get; set; }
 
-        public AnswerList Answers { get; } = new AnswerList();
+        public AnswerList Answers { get; set; } = new AnswerList();
 
         public Answer CurrentAnswer { get; set; }
 
@@ -90,5 +90,11 @@ namespace WeltaRia
             float.TryParse(PreferredAnswerValue, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out floatValue);
             return answer != null || !string.IsNullOrEmpty(PreferredAnswer);
         }
+
+        public string InfoLinkURL { get; set; }
+
+        public string InfoLinkToolTipMessage { get; set; }
+
+        public string InfoLinkIconURL { get; set; }
     }
 }

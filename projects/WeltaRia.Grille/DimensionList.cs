@@ -32,5 +32,10 @@ namespace WeltaRia
         {
             return Find(d => d.MeasurementKind == type);
         }
+
+        public Dimension this[System.Guid id]
+        {
+            get { return Find(d => d.DimensionID == id); }
+        }
     }
 }

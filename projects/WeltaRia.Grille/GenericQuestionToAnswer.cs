@@ -36,5 +36,9 @@ namespace WeltaRia
         {
             return this.AnswerID.GetHashCode() ^ this.QuestionID.GetHashCode();
         }
+
+        public GenericQuestionToAnswer()
+        {
+        }
     }
 }

@@ -34,5 +34,18 @@ namespace WeltaRia
         public Guid MullID { get; set; }
 
         public float Value { get; set; }
+
+        public Mull()
+        {
+        }
+
+        public Mull(MullOrientations orientation)
+        {
+            Orientation = orientation;
+        }
+
+        public MullOrientations Orientation { get; set; }
+
+        public new MullQuestionTypes QuestionType { get; set; }
     }
 }

@@ -9,27 +9,18 @@ using TormeVex.ProductGroups;
 namespace WeltaRia
 {
     /// <summary>An answer of a mull.</summary>
-    public class MullAnswer
+    public class MullAnswer : Answer
     {
 
-        public FilteringTypes FilterType { get; set; }
 
-        public Guid ID { get; set; }
 
         public MullTypes mullType { get; set; }
 
-        public TormeVex.ProductGroups.clsProductGroup ActiveProductGroup { get; set; }
 
-        public bool Visible { get; set; }
 
-        public float FloatValue { get; set; }
 
-        public string BackendName { get; set; }
 
-        public string DisplayName { get; set; }
 
-        public string HelpDescription { get; set; }
 
-        public string HelpImage { get; set; }
     }
 }

@@ -9,7 +9,7 @@ using TormeVex.ProductGroups;
 namespace WeltaRia
 {
     /// <summary>An option of an extensible mull.</summary>
-    public class MullOption
+    public class MullOption : TormeVex.ProductGroups.ProductGroupInterface
     {
 
         public FilteringTypes FilterType { get; set; }

@@ -7,7 +7,7 @@ using TormeVex;
 
 namespace WeltaRia
 {
-    public class Question
+    public class Question : TormeVex.ProductGroups.ProductGroupInterface, IInfoLinkEntity
     {
         public Guid QuestionID { get; set; } = Guid.NewGuid();
         public string BackendName { get; set; }
@@ -16,7 +16,7 @@ namespace WeltaRia
         public bool Visible { get; set; } = true;
         public bool Locked { get; set; }
         public StopTypeEnum StopType { get; set; }
-        public AnswerList Answers { get; } = new AnswerList();
+        public AnswerList Answers { get; set; } = new AnswerList();
         public Answer CurrentAnswer { get; set; }
         public float CurrentFloatValue { get; set; }
         public string CurrentStringValue { get; set; } = "";
@@ -95,7 +95,7 @@ namespace WeltaRia
         public bool RequireAllUnitsInWindowSetSelected { get; set; }
 
         /// <summary>Answers the question with its default answer; with applyUnansweredAnswer an unanswered question takes the first visible answer when it has no default.</summary>
-        public void SetDefaultAnswer(bool applyUnansweredAnswer)
+        public void SetDefaultAnswer(bool applyUnansweredAnswer = false)
         {
             Answer answer = string.IsNullOrEmpty(DefaultAnswer) ? null : Answers.Find(a => a.BackendName == DefaultAnswer);
             if (answer == null && applyUnansweredAnswer && CurrentAnswer == null)
@@ -108,5 +108,7 @@ namespace WeltaRia
                 AnsweredBy = AnsweredBy.Default;
             }
         }
+
+        public string InfoLinkToolTipMessage { get; set; }
     }
 }

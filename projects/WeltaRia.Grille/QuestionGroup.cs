@@ -7,7 +7,7 @@ using TormeVex.ProductGroups;
 
 namespace WeltaRia
 {
-    public class QuestionGroup
+    public class QuestionGroup : IInfoLinkEntity
     {
         public string BackendName { get; set; }
 

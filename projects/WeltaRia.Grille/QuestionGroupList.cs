@@ -37,5 +37,10 @@ namespace WeltaRia
             }
             return null;
         }
+
+        public QuestionGroup this[System.Guid id]
+        {
+            get { return Find(g => g.ID == id); }
+        }
     }
 }

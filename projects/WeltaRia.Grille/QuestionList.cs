@@ -35,5 +35,18 @@ namespace WeltaRia
                 }
             }
         }
+
+        public QuestionList()
+        {
+        }
+
+        public QuestionList(IEnumerable<Question> questions) : base(questions)
+        {
+        }
+
+        public Question this[System.Guid id]
+        {
+            get { return Find(q => q.QuestionID == id); }
+        }
     }
 }

@@ -8,7 +8,7 @@ using System.Collections.Generic;
 namespace WeltaRia
 {
     /// <summary>Quick codes.</summary>
-    public class QuickCodeList : ArrayList
+    public class QuickCodeList : ZALDETIAArrayList3
     {
     }
 }

@@ -14,7 +14,7 @@ namespace WeltaRia
 
         public Guid GroupID { get; set; }
 
-        public List<Guid> Dimensions { get; } = new List<Guid>();
+        public List<object> Dimensions { get; } = new List<object>();
 
         public List<Guid> Questions { get; } = new List<Guid>();
 

@@ -8,7 +8,7 @@ using System.Collections.Generic;
 namespace WeltaRia
 {
     /// <summary>The standard sizes of a window set or window.</summary>
-    public class StandardList : List<Standard>
+    public class StandardList : ZALDETIAArrayList3
     {
     }
 }

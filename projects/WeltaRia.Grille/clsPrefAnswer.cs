@@ -13,7 +13,7 @@ namespace WeltaRia
 
         public bool Visible { get; set; }
 
-        public float Value { get; set; }
+        public string Value { get; set; }
 
         public string Name { get; set; }
     }

@@ -11,6 +11,12 @@ namespace WeltaRia
     {
         private static readonly Dictionary<string, bool> m_dicI18NEnabled = new Dictionary<string, bool>();
 
+        /// <summary>The text type of a database's name columns: NVarChar where it holds Unicode text, else VarChar.</summary>
+        public static System.Data.SqlDbType GetVarCharType(string ConnectionString)
+        {
+            return I18NEnabled(ConnectionString) ? System.Data.SqlDbType.NVarChar : System.Data.SqlDbType.VarChar;
+        }
+
         public static bool I18NEnabled(string ConnectionString)
         {
             lock (m_dicI18NEnabled)

@@ -16,5 +16,12 @@ namespace WeltaRia
         public EntryDoorQuestionCategories Category { get; set; }
 
         public bool MainGlass { get; set; }
+
+        public EntryDoorQuestion(Guid id, EntryDoorQuestionCategories category, bool mainGlass)
+        {
+            Id = id;
+            Category = category;
+            MainGlass = mainGlass;
+        }
     }
 }

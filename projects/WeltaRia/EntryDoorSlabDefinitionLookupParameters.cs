@@ -15,14 +15,14 @@ namespace WeltaRia
 
         public int GroupId { get; set; }
 
-        public string CallWidth { get; set; }
+        public Answer CallWidth { get; set; }
 
-        public string CallHeight { get; set; }
+        public Answer CallHeight { get; set; }
 
         /// <summary>The cache key of the lookup.</summary>
         public string GetKey()
         {
-            return string.Join("|", GroupId, CallWidth, CallHeight, GroupSizeType);
+            return string.Join("|", GroupId, CallWidth == null ? null : CallWidth.BackendName, CallHeight == null ? null : CallHeight.BackendName, GroupSizeType);
         }
     }
 }

@@ -22,6 +22,9 @@ namespace WeltaRia
         }
 
         public Dictionary<int, WindowCacheInfo> WindowCacheClass { get; private set; }
+        public Dictionary<int, AWindowset> WindowSetCacheClass { get; } = new Dictionary<int, AWindowset>();
+        public Dictionary<int, AVSAWrapping> WrappingCacheClass { get; } = new Dictionary<int, AVSAWrapping>();
+        public Dictionary<string, AParametric> ParametricCacheClass { get; } = new Dictionary<string, AParametric>();
         public Dictionary<int, GrilleAppCacheInfo> GrilleAppCacheClass { get; private set; }
         public Dictionary<int, GrillePatternCacheInfo> GrillePatternCacheClass { get; private set; }
         public Dictionary<int, PKLibraryCacheInfoList> PKLibraryCacheClass { get; private set; }

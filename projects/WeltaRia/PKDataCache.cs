@@ -31,6 +31,17 @@ namespace WeltaRia
 
         /// <summary>The MRU number that an entry used now gets.</summary>
         public int CurrentWindowMRUNumber { get; set; }
+
+        /// <summary>Hits and misses of the cache, by kind of object, as the data access counts them.</summary>
+        public int WindowHits { get; set; }
+        public int WindowMisses { get; set; }
+        public int GrilleAppHits { get; set; }
+        public int GrilleAppMisses { get; set; }
+        public int GrillePatternHits { get; set; }
+        public int GrillePatternMisses { get; set; }
+
+        /// <summary>The kinds of PK object kept out of the cache.</summary>
+        public List<TormeVex.PKDLLTypes> PKCacheUsedExclusions { get; set; } = new List<TormeVex.PKDLLTypes>();
         public int CurrentGrilleAppMRUNumber { get; set; }
         public int CurrentGrillePatternMRUNumber { get; set; }
         public int CurrentPKLibraryMRUNumber { get; set; }

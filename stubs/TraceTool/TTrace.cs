@@ -7,6 +7,12 @@ namespace TraceTool
     {
         private static readonly TraceNode m_oDebug = new TraceNode("Debug");
 
+        /// <summary>The warning trace.</summary>
+        public static TraceNode Warning { get; } = new TraceNode("Warning");
+
+        /// <summary>The error trace.</summary>
+        public static TraceNode Error { get; } = new TraceNode("Error");
+
         /// <summary>The debug trace.</summary>
         public static TraceNode Debug
         {

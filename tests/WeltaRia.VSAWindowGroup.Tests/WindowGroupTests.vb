@@ -43,10 +43,41 @@ Public Class WindowGroupTests
     End Class
 
     Private Class TestDataAccess
-        Inherits AVSADataAccess
+        Implements WeltaRia.Data.IDataAccess
 
-        Public Overrides Function GetMullWindowGroupClass(ByVal ID As Integer) As AVSAWrapping
+        Public Function GetMullWindowGroupClass(ByVal ID As Integer) As Object Implements WeltaRia.Data.IDataAccess.GetMullWindowGroupClass
             Return New TestWrapping
+        End Function
+
+        Public Property DebugMode As Boolean Implements WeltaRia.Data.IDataAccess.DebugMode
+        Public Property CreatingPKCache As Boolean Implements WeltaRia.Data.IDataAccess.CreatingPKCache
+
+        Public ReadOnly Property CurrentBrandID As Integer Implements WeltaRia.Data.IDataAccess.CurrentBrandID
+            Get
+                Return 0
+            End Get
+        End Property
+
+        Public ReadOnly Property ProductGroups As Hashtable Implements WeltaRia.Data.IDataAccess.ProductGroups
+            Get
+                Return New Hashtable
+            End Get
+        End Property
+
+        Public Function GetStainedGlassList() As ArrayList Implements WeltaRia.Data.IDataAccess.GetStainedGlassList
+            Return New ArrayList
+        End Function
+
+        Public Function GetSGDimension(ByRef type As String) As Double Implements WeltaRia.Data.IDataAccess.GetSGDimension
+            Return 0
+        End Function
+
+        Public Function GetGrilleAppClass(ByVal GAI As Integer, ByVal monikeranddll As String) As Object Implements WeltaRia.Data.IDataAccess.GetGrilleAppClass
+            Return Nothing
+        End Function
+
+        Public Function GetGrillePatternClass(ByVal GPI As Integer, ByVal monikeranddll As String) As Object Implements WeltaRia.Data.IDataAccess.GetGrillePatternClass
+            Return Nothing
         End Function
     End Class
 

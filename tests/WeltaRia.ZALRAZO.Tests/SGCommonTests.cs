@@ -20,7 +20,13 @@ namespace WeltaRia.ZALRAZO.Tests
         private class FakeDataAccess : WeltaRia.Data.IDataAccess
         {
             public ArrayList Glasses = new ArrayList();
-            public bool DebugMode { get { return false; } }
+            public bool DebugMode { get; set; }
+            public bool CreatingPKCache { get; set; }
+            public int CurrentBrandID { get { return 0; } }
+            public Hashtable ProductGroups { get { return new Hashtable(); } }
+            public object GetGrilleAppClass(int GAI, string monikeranddll) { return null; }
+            public object GetGrillePatternClass(int GPI, string monikeranddll) { return null; }
+            public object GetMullWindowGroupClass(int WrapID) { return null; }
             public ArrayList GetStainedGlassList() { return Glasses; }
             public double GetSGDimension(ref string type)
             {

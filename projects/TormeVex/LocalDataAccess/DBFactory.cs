@@ -170,6 +170,20 @@ namespace ZALDETIA.LocalDataAccess
             return GetCommand(ToBrandDatabaseType(providerType), sql, connection);
         }
 
+        /// <summary>A command of the connection's own provider (any provider, ODBC included) with the SQL.</summary>
+        public static DbCommand GetCommand(TormeVex.DataProviderType providerType, string sql, IDbConnection connection)
+        {
+            DbCommand command = (DbCommand)connection.CreateCommand();
+            command.CommandText = sql;
+            return command;
+        }
+
+        /// <summary>An unopened connection of the provider, its connection string set later.</summary>
+        public static DbConnection GetConnection(TormeVex.DataProviderType providerType)
+        {
+            return GetConnection(ToBrandDatabaseType(providerType), string.Empty);
+        }
+
         public static DbCommand GetCommand(TormeVex.DataProviderType providerType)
         {
             return GetCommand(ToBrandDatabaseType(providerType));

@@ -163,6 +163,12 @@ namespace TormeVex.ProductGroups
         public static readonly LinkedObjectsForProductGroupsFlags Mull_VertMull = Bit(131);
         public static readonly LinkedObjectsForProductGroupsFlags VertMullOption = Bit(132);
 
+        /// <summary>The set whose first 64 kinds are the bits of the number (a flags value written as a number).</summary>
+        public static explicit operator LinkedObjectsForProductGroupsFlags(long bits)
+        {
+            return new LinkedObjectsForProductGroupsFlags((ulong)bits, 0);
+        }
+
         public static LinkedObjectsForProductGroupsFlags operator |(LinkedObjectsForProductGroupsFlags a, LinkedObjectsForProductGroupsFlags b)
         {
             return new LinkedObjectsForProductGroupsFlags(a.m_uLow | b.m_uLow, a.m_uHigh | b.m_uHigh, a.m_uTop | b.m_uTop);

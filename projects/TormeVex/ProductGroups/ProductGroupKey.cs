@@ -24,7 +24,7 @@ namespace TormeVex.ProductGroups
         /// Sets the key's values. Returns false, a key not to use, when no ID is given, unless
         /// AllowEmpty is true.
         /// </summary>
-        public bool SetData(LinkedObjectsForProductGroups LinkType, int? ObjectID1, int? ObjectID2, int? ObjectID3, Guid? ObjectGuid1, Guid? ObjectGuid2, bool AllowEmpty)
+        public bool SetData(LinkedObjectsForProductGroups LinkType, int? ObjectID1 = null, int? ObjectID2 = null, int? ObjectID3 = null, Guid? ObjectGuid1 = null, Guid? ObjectGuid2 = null, bool AllowEmpty = false)
         {
             this.LinkType = LinkType;
             this.ObjectID1 = ObjectID1;
@@ -35,12 +35,38 @@ namespace TormeVex.ProductGroups
             return AllowEmpty || ObjectID1.HasValue || ObjectID2.HasValue || ObjectID3.HasValue || ObjectGuid1.HasValue || ObjectGuid2.HasValue;
         }
 
+        /// <summary>A key of an object known by GUIDs alone (a question, or a question and answer).</summary>
+        public bool SetData(LinkedObjectsForProductGroups LinkType, Guid ObjectGuid1, Guid? ObjectGuid2 = null)
+        {
+            return SetData(LinkType, null, null, null, ObjectGuid1, ObjectGuid2, false);
+        }
+
+        /// <summary>
+        /// A key of an object known by other IDs than the forms above give (a series and window set,
+        /// a question GUID in an ID's place): the IDs are kept in their order and make the key.
+        /// </summary>
+        public bool SetData(LinkedObjectsForProductGroups LinkType, object iSeriesID = null, object iWindowsetID = null, object iObjectID = null, object iDimensionID = null, object iAnswerID = null)
+        {
+            SetData(LinkType, null, null, null, null, null, true);
+            m_aOtherIDs = new[] { iSeriesID, iWindowsetID, iObjectID, iDimensionID, iAnswerID };
+            return iSeriesID != null || iWindowsetID != null || iObjectID != null || iDimensionID != null || iAnswerID != null;
+        }
+
+        /// <summary>A key of the link type alone.</summary>
+        public bool SetData(LinkedObjectsForProductGroups LinkType)
+        {
+            return SetData(LinkType, null, null, null, null, null, true);
+        }
+
+        private object[] m_aOtherIDs = new object[0];
+
         public override bool Equals(object obj)
         {
             ProductGroupKey other = obj as ProductGroupKey;
             return other != null && other.LinkType == LinkType
                 && other.ObjectID1 == ObjectID1 && other.ObjectID2 == ObjectID2 && other.ObjectID3 == ObjectID3
-                && other.ObjectGuid1 == ObjectGuid1 && other.ObjectGuid2 == ObjectGuid2;
+                && other.ObjectGuid1 == ObjectGuid1 && other.ObjectGuid2 == ObjectGuid2
+                && System.Linq.Enumerable.SequenceEqual(other.m_aOtherIDs, m_aOtherIDs);
         }
 
         public override int GetHashCode()
@@ -51,6 +77,10 @@ namespace TormeVex.ProductGroups
             hash = hash * 31 + ObjectID3.GetHashCode();
             hash = hash * 31 + ObjectGuid1.GetHashCode();
             hash = hash * 31 + ObjectGuid2.GetHashCode();
+            foreach (object id in m_aOtherIDs)
+            {
+                hash = hash * 31 + (id == null ? 0 : id.GetHashCode());
+            }
             return hash;
         }
     }

@@ -8,6 +8,12 @@ namespace TormeVex.Quotation
     /// <summary>A quote: its header, project, lines and attachments.</summary>
     public class clsQuotation : IEnumerable
     {
+        /// <summary>The configurator preferences saved with the quote.</summary>
+        public TormeVex.Preferences.clsPreferencesList ConfiguratorPreferences { get; set; }
+
+        /// <summary>The quote's business segment; -1 for several, 0 for none.</summary>
+        public int BusinessSegment { get; set; }
+
         public Guid QuotationID { get; set; }
         public Guid ClientID { get; set; }
         public int ProjectID { get; set; } = -1;

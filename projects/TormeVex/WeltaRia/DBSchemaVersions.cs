@@ -236,6 +236,8 @@ namespace WeltaRia
         Sep2008To2010,
         Oct2005To2008,
         Dec2015To2016,
-        Jul2009To2010
+        Jul2009To2010,
+        Version44,
+        Version40
     }
 }

@@ -1,0 +1,85 @@
+using System.Collections.Generic;
+
+namespace WeltaRia
+{
+    /// <summary>
+    /// The PK cache's lookups and additions by brand as the data access makes them: an object is
+    /// cached with its assembly and most-recently-used number, under its ID (and class name, for
+    /// PK libraries), in its brand's PKCachedData, which is made on first use.
+    /// </summary>
+    public static class PKCacheExtensions
+    {
+        public static bool ContainsClass(this Dictionary<int, GrilleAppCacheInfo> cache, int id)
+        {
+            GrilleAppCacheInfo info;
+            return cache.TryGetValue(id, out info) && info.GrilleApp != null;
+        }
+
+        public static bool ContainsClass(this Dictionary<int, GrillePatternCacheInfo> cache, int id)
+        {
+            GrillePatternCacheInfo info;
+            return cache.TryGetValue(id, out info) && info.GrillePattern != null;
+        }
+
+        public static bool ContainsClass(this Dictionary<int, WindowCacheInfo> cache, int id)
+        {
+            WindowCacheInfo info;
+            return cache.TryGetValue(id, out info) && info.Window != null;
+        }
+
+        public static bool ContainsKeyPair(this Dictionary<int, PKLibraryCacheInfoList> cache, int id, string className)
+        {
+            PKLibraryCacheInfoList list;
+            PKLibraryCacheInfo info;
+            return cache.TryGetValue(id, out list) && list.TryGetValue(className, out info) && info.PKLibrary != null;
+        }
+
+        public static void AddWindowClass(this Dictionary<int, PKCachedData> brandCache, int brandID, int id, int mruNumber, AWindow window)
+        {
+            Brand(brandCache, brandID).WindowCacheClass[id] = new WindowCacheInfo(window, window.GetType().Assembly, mruNumber, id, brandID);
+        }
+
+        public static void AddGrilleAppClass(this Dictionary<int, PKCachedData> brandCache, int brandID, int id, int mruNumber, AGrilleApp grilleApp)
+        {
+            Brand(brandCache, brandID).GrilleAppCacheClass[id] = new GrilleAppCacheInfo(grilleApp, grilleApp.GetType().Assembly, mruNumber, id, brandID);
+        }
+
+        public static void AddGrillePatternClass(this Dictionary<int, PKCachedData> brandCache, int brandID, int id, int mruNumber, AGrillePattern grillePattern)
+        {
+            Brand(brandCache, brandID).GrillePatternCacheClass[id] = new GrillePatternCacheInfo(grillePattern, grillePattern.GetType().Assembly, mruNumber, id, brandID);
+        }
+
+        public static void AddPKLibraryClass(this Dictionary<int, PKCachedData> brandCache, int brandID, int id, string className, int mruNumber, AVSAPKLibrary library)
+        {
+            PKCachedData data = Brand(brandCache, brandID);
+            PKLibraryCacheInfoList list;
+            if (!data.PKLibraryCacheClass.TryGetValue(id, out list))
+            {
+                list = new PKLibraryCacheInfoList(library.GetType().Assembly);
+                data.PKLibraryCacheClass[id] = list;
+            }
+            list[className] = new PKLibraryCacheInfo(library, library.GetType().Assembly, mruNumber, id, className, brandID);
+        }
+
+        public static void AddWindowsetClass(this Dictionary<int, PKCachedData> brandCache, int brandID, int id, AWindowset windowset)
+        {
+            Brand(brandCache, brandID).WindowSetCacheClass[id] = windowset;
+        }
+
+        public static void AddWrappingClass(this Dictionary<int, PKCachedData> brandCache, int brandID, int id, AVSAWrapping wrapping)
+        {
+            Brand(brandCache, brandID).WrappingCacheClass[id] = wrapping;
+        }
+
+        private static PKCachedData Brand(Dictionary<int, PKCachedData> brandCache, int brandID)
+        {
+            PKCachedData data;
+            if (!brandCache.TryGetValue(brandID, out data))
+            {
+                data = new PKCachedData();
+                brandCache[brandID] = data;
+            }
+            return data;
+        }
+    }
+}
