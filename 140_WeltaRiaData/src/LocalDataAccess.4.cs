@@ -854,7 +854,7 @@ namespace WeltaRia.Data {
 			} // using
 			
 			// Answers are loaded after the reader closes, because they use the same connection.
-			DataAccessStatic.LoadDimensionAnswers(window.WID, dims, TranslationTables.eWDATranslations, false, pplusConn, this.m_eCurrentSchemaVersion, m_bEnableTranslator, m_oTranslator);
+			DataAccessStatic.LoadDimensionAnswers(window.WID, dims, TranslationTables.Window_Dimensions, false, pplusConn, this.m_eCurrentSchemaVersion, m_bEnableTranslator, m_oTranslator);
 
 			window.Dimensions = dims;
 			DataAccessTraceHelper.EndDebugTrace(m_oAppConfig);
@@ -881,7 +881,7 @@ namespace WeltaRia.Data {
 
 			// The dimension rows must be read before the answers are attached. Dimension order
 			// follows DimensionOrder.
-			DataAccessStatic.LoadDimensionAnswers(WSID, dims, TranslationTables.eWSDATranslations, false, pplusConn, this.m_eCurrentSchemaVersion, m_bEnableTranslator, m_oTranslator);
+			DataAccessStatic.LoadDimensionAnswers(WSID, dims, TranslationTables.Dimensions, false, pplusConn, this.m_eCurrentSchemaVersion, m_bEnableTranslator, m_oTranslator);
 			return dims;
 		} // GetWindowSetDimensions()
 

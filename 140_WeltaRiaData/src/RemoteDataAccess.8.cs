@@ -97,7 +97,7 @@ namespace WeltaRia.Data
             }
 
             //Load all of the standard dimension answers if applicable
-            DataAccessStatic.LoadDimensionAnswers(WID, dl, TranslationTables.dimensionswindows, true, pplusConn, this.m_eCurrentSchemaVersion, this.m_bEnableTranslator, this.m_oTranslator);
+            DataAccessStatic.LoadDimensionAnswers(WID, dl, TranslationTables.Window_Dimensions, true, pplusConn, this.m_eCurrentSchemaVersion, this.m_bEnableTranslator, this.m_oTranslator);
 
             return dl;
 
@@ -144,7 +144,7 @@ namespace WeltaRia.Data
                 rd.Close();
             }
 
-            DataAccessStatic.LoadDimensionAnswers(WSID, dl, TranslationTables.DimensionAnswers, true, pplusConn, this.m_eCurrentSchemaVersion, this.m_bEnableTranslator, this.m_oTranslator);
+            DataAccessStatic.LoadDimensionAnswers(WSID, dl, TranslationTables.Dimensions, true, pplusConn, this.m_eCurrentSchemaVersion, this.m_bEnableTranslator, this.m_oTranslator);
 
             return dl;
         }

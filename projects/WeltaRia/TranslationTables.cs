@@ -59,10 +59,6 @@ namespace WeltaRia
         PKStandardMessages,
         WindowSetInfo,
         WindowInfo,
-        eWindowTranslations,
-        eWDATranslations,
-        eWSDimensionTranslations,
-        eWSDATranslations,
         eWGDimensionTranslations,
         eWGDATranslations,
         Windowset,
@@ -142,6 +138,10 @@ namespace WeltaRia
         FENMEROProducts,
         RuleDisplayMessages,
         AttributeDescriptions,
-        FENMEROCategories_UMCategories
+        FENMEROCategories_UMCategories,
+        eWindowTranslations,
+        eWSDimensionTranslations,
+        eWSDATranslations,
+        eWDATranslations
     }
 }

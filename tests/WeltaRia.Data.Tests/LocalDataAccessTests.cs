@@ -1,0 +1,169 @@
+using System;
+using System.Collections;
+using System.Data.SQLite;
+using System.IO;
+using TormeVex;
+using TormeVex.Brands;
+using TormeVex.CentralizedProductFiltering;
+using WeltaRia;
+using WeltaRia.Data;
+using Xunit;
+
+public class LocalDataAccessTests : IDisposable
+{
+    private readonly string m_sDir = Path.Combine(Path.GetTempPath(), "WeltaRiaDataTests", Guid.NewGuid().ToString("N"));
+    private readonly string m_sDatabase;
+    private static readonly Guid Mulling = Guid.NewGuid();
+
+    public LocalDataAccessTests()
+    {
+        Directory.CreateDirectory(m_sDir);
+        m_sDatabase = Path.Combine(m_sDir, "paradigmplus.db3");
+        Execute("CREATE TABLE DBSchema (SchemaVersion int)",
+                "INSERT INTO DBSchema VALUES (4)",
+                "CREATE TABLE windowsets (windowsetid int, Moniker text, DISPNAME text, NAME text, TreeID int, Facing int, Stackable int, KeepGrowVisible int, CenterStack int, MullsDefineStandard int)",
+                "INSERT INTO windowsets VALUES (7, 'WS7', 'Double Hung', 'DH', 3, 0, 1, 0, 1, 1)",
+                "CREATE TABLE Dimensions (DimensionID text, BackendName text, DisplayName text, DimensionOrder int, DimensionValue real, MeasurementType int, QuestionType int, Visible int, locked int, uomConvert int, CommonLogicValue int, IncludeInAttributeDisplay int, ConsistencyCheck int, ConsistencyCheckLockedForExternal int, RequireAllUnitsInWindowSetSelected int, UnansweredStopType int, ShowAlternateUOM int, AnswerID text)",
+                "CREATE TABLE WindowSetsToDimensions (WindowSetID int, DimensionID text)",
+                "CREATE TABLE DimensionAnswers (AnswerID text, DisplayName text, FloatValue real, AnswerOrder int, Visible int, BackendName text, HelpImage text, HelpDescription text, InfoLinkURL text, InfoLinkIconURL text, InfoLinkToolTipMessage text)",
+                "CREATE TABLE DimensionsToDimensionAnswers (DimensionID text, AnswerID text, WindowSetID int)",
+                "CREATE TABLE DimensionAnswersHoverData (AnswerID text, Text text)",
+                "CREATE TABLE LayoutQuestions (QuestionID text, Visible int, DisplayName text, QuestionType int, uomConversion int, CallQuestionChangeLogic int, QuestionOrder int, LayoutQuestionType int, BackendName text)",
+                "CREATE TABLE WindowSetsToLayoutQuestions (WindowSetID int, QuestionID text, DefaultAnswer text)",
+                "CREATE TABLE LayoutAnswers (AnswerID text, Visible int, DisplayName text, StringValue text, FloatValue real, BackendName text, HelpImage text, HelpDescription text, AnswerOrder int)",
+                "CREATE TABLE LayoutQuestionsToAnswers (WindowSetID int, QuestionID text, AnswerID text)",
+                "CREATE TABLE LayoutAnswersHoverData (AnswerID text, Text text)",
+                "CREATE TABLE WindowSetSystemSettings (ID text, WindowSetID int, Name text, SysValue real)",
+                "INSERT INTO WindowSetSystemSettings VALUES ('" + Guid.NewGuid() + "', 7, 'MaxWide', 4)",
+                "INSERT INTO LayoutQuestions VALUES ('" + Mulling + "', 1, 'Mulling', 0, 0, 0, 1, 0, 'MULLING')",
+                "INSERT INTO WindowSetsToLayoutQuestions VALUES (7, '" + Mulling + "', 'SIDE')",
+                "INSERT INTO LayoutAnswers VALUES ('" + Guid.NewGuid() + "', 1, 'Side by side', 'SIDE', 0, 'SIDE', '', '', 1)",
+                "INSERT INTO LayoutAnswers VALUES ('" + Guid.NewGuid() + "', 1, 'Stacked', 'STACK', 0, 'STACK', '', '', 2)",
+                "INSERT INTO LayoutQuestionsToAnswers SELECT 7, '" + Mulling + "', AnswerID FROM LayoutAnswers");
+    }
+
+    public void Dispose()
+    {
+        SQLiteConnection.ClearAllPools();
+        try { Directory.Delete(m_sDir, true); } catch (IOException) { }
+    }
+
+    private void Execute(params string[] statements)
+    {
+        using (SQLiteConnection connection = new SQLiteConnection("Data Source=" + m_sDatabase))
+        {
+            connection.Open();
+            foreach (string sql in statements)
+            {
+                using (SQLiteCommand command = new SQLiteCommand(sql, connection))
+                {
+                    command.ExecuteNonQuery();
+                }
+            }
+        }
+    }
+
+    /// <summary>Opens the brand's local database as the configurator opens each brand (InitializeSingleDataAccess).</summary>
+    private LocalDataAccess Open(ParadigmPlusAppConfig config = null)
+    {
+        LocalDataAccess data = new LocalDataAccess();
+        data.WorkingPath = m_sDir;
+        data.Initialize(m_sDatabase, null, null, string.Empty, new ClassFactory(), null, null, new ParadigmPerformanceList(),
+            PKDataMethods.PKDLLDataMethod, config ?? new ParadigmPlusAppConfig(string.Empty, m_sDir), 5, new Hashtable(), DateTime.Today, DateTime.Today, false,
+            null, new BrandList(), 1, ManufacturerMeasurementTypes.Imperial, ManufacturerMeasurementTypes.Imperial, string.Empty, null, null,
+            null, null, null, null, DateTime.Today, null, string.Empty, new CentralizedProductFilterRuleSet(), WebConfiguratorContext.Unknown);
+        data.PKPath = m_sDir;
+        return data;
+    }
+
+    [Fact]
+    public void GetWindowSetReadsTheWindowSetOfTheLocalDatabase()
+    {
+        using (LocalDataAccess data = Open())
+        {
+            AWindowset windowset = (AWindowset)data.GetWindowSet(7);
+
+            Assert.Equal(7, windowset.WSID);
+            Assert.Equal("WS7", windowset.Moniker);
+            Assert.Equal("Double Hung", windowset.DisplayName);
+            Assert.Equal("DH", windowset.Name);
+            Assert.True(windowset.Stackable);
+            Assert.True(windowset.AllowCenterStack);
+            Question mulling = Assert.Single(windowset.LayoutQuestions);
+            Assert.Equal(Mulling, mulling.QuestionID);
+            Assert.Equal("MULLING", mulling.BackendName);
+            Assert.Equal(new[] { "SIDE", "STACK" }, mulling.Answers.ConvertAll(a => a.BackendName));
+            Assert.Equal("SIDE", mulling.CurrentAnswer.BackendName);
+            Assert.Equal(4f, Assert.Single(windowset.SystemSettings).Value);
+        }
+    }
+
+    [Fact]
+    public void GetAllWindowsReadsTheWindowsOfTheLocalDatabaseInTheirOrder()
+    {
+        Execute("CREATE TABLE windows (windowid int, name text)",
+                "INSERT INTO windows VALUES (12, 'Picture')",
+                "INSERT INTO windows VALUES (11, 'Casement')");
+        using (LocalDataAccess data = Open())
+        {
+            WindowInfo[] windows = (WindowInfo[])data.GetAllWindows().ToArray(typeof(WindowInfo));
+
+            Assert.Equal(new[] { 11, 12 }, Array.ConvertAll(windows, w => w.WindowID));
+            Assert.Equal(new[] { "Casement", "Picture" }, Array.ConvertAll(windows, w => w.WindowName));
+        }
+    }
+
+    [Fact]
+    public void QuestionExtraFieldsStayCachedUntilTheirTimeToLivePassesThenReload()
+    {
+        // The brand configuration gives the question extra fields a sliding time to live of 0.3 s.
+        new TormeVex.Security.Encryption().Encrypt("<configurator><config /><DataAccessCacheTimeToLiveSettings QuestionExtraFields=\"0.005\" /></configurator>",
+            Path.Combine(m_sDir, "configurator.config.enc"));
+        File.WriteAllText(Path.Combine(m_sDir, "configuratorIP.config"), "<configurator><config /></configurator>");
+        Guid questionID = Guid.NewGuid();
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.AddedQuestionExtraFieldTables,
+                "CREATE TABLE QuestionExtraValues (QuestionType int, QuestionIntID int, QuestionID text, FieldName text, Value text)",
+                "INSERT INTO QuestionExtraValues VALUES (" + (int)QuestionExtraFieldType.Webset + ", 0, '" + questionID + "', 'Color', 'White')");
+        using (LocalDataAccess data = Open())
+        {
+            Assert.Equal("White", data.GetQuestionExtraFields(questionID, QuestionExtraFieldType.Webset)[0].Value);
+            Execute("UPDATE QuestionExtraValues SET Value = 'Black'");
+
+            Assert.Equal("White", data.GetQuestionExtraFields(questionID, QuestionExtraFieldType.Webset)[0].Value);
+            System.Threading.Thread.Sleep(700);
+            Assert.Equal("Black", data.GetQuestionExtraFields(questionID, QuestionExtraFieldType.Webset)[0].Value);
+        }
+    }
+
+    [Fact]
+    public void TheLocalDataAccessReadsSQLiteFilesAndRefusesAMissingOne()
+    {
+        using (LocalDataAccess data = Open())
+        {
+            Assert.Equal(SQLConnectionType.SQLite, data.DataAccessSQLConnectionType);
+        }
+        File.Delete(m_sDatabase);
+        FileNotFoundException missing = Assert.Throws<FileNotFoundException>(() => Open());
+        Assert.Contains("paradigmplus.db3 is missing", missing.Message);
+    }
+
+    [Fact]
+    public void TheRemoteDataAccessOpensTheBrandsServerDatabaseAndFailsWhenItCannotBeReached()
+    {
+        RemoteDataAccess data = new RemoteDataAccess();
+        Assert.ThrowsAny<System.Data.Common.DbException>(() => data.Initialize("Data Source=127.0.0.1,1;Initial Catalog=ParadigmPlus;Integrated Security=false;User ID=pp;Password=pp;Connect Timeout=2",
+            null, null, string.Empty, new ClassFactory(), null, null, new ParadigmPerformanceList(), PKDataMethods.PKDLLDataMethod,
+            new ParadigmPlusAppConfig(string.Empty, m_sDir), 5, new Hashtable(), DateTime.Today, DateTime.Today, false, null, new BrandList(), 1,
+            ManufacturerMeasurementTypes.Imperial, ManufacturerMeasurementTypes.Imperial, string.Empty, null, null, null, null, null, null,
+            DateTime.Today, null, new CentralizedProductFilterRuleSet(), WebConfiguratorContext.Unknown));
+    }
+
+    /// <summary>The class factory the program hands in: here the generic window set for every moniker.</summary>
+    private class ClassFactory : IASIClassFactory
+    {
+        public object GetObject(string Type, string ID, string Moniker, int BrandID) { return Type == "windowset" ? new Windowset() : null; }
+        public object GetObject(string Type, string ID, int BrandID) { return null; }
+        public object GetObject(string Type, int BrandID, out Exception FailedException) { FailedException = null; return null; }
+        public object GetObject(string Type, int BrandID) { return null; }
+    }
+}
