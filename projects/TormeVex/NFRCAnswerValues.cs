@@ -1,9 +1,3 @@
-using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex.ProductGroups;
-
 namespace TormeVex
 {
     /// <summary>One NFRC ratings row: the values of its fields.</summary>

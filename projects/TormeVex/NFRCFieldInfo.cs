@@ -1,9 +1,3 @@
-using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex.ProductGroups;
-
 namespace TormeVex
 {
     /// <summary>An NFRC field a lookup matches on: its value and how it is compared.</summary>

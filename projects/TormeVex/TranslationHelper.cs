@@ -1,7 +1,3 @@
-using System;
-using System.Collections;
-using System.IO;
-using TormeVex.ProductGroups;
 using System.Collections.Generic;
 
 namespace TormeVex

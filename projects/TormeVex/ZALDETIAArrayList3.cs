@@ -1,9 +1,3 @@
-using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex.ProductGroups;
-
 namespace TormeVex
 {
     /// <summary>A list of the data access's records (quick codes, standards, dimensions).</summary>

@@ -1,10 +1,3 @@
-using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex;
-using TormeVex.ProductGroups;
-
 namespace WeltaRia.Data
 {
     /// <summary>A question of a step.</summary>

@@ -1,10 +1,3 @@
-using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex;
-using TormeVex.ProductGroups;
-
 namespace WeltaRia.Data
 {
     /// <summary>A product tree row as read from the tree table, before nodes are built from it.</summary>

@@ -1,7 +1,3 @@
-using System.Collections;
-using System.IO;
-using TormeVex;
-using TormeVex.ProductGroups;
 using System;
 using System.Collections.Generic;
 using System.Xml;

@@ -1,9 +1,3 @@
-using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex;
-using TormeVex.ProductGroups;
 using WeltaRia;
 
 namespace WeltaRia.Data

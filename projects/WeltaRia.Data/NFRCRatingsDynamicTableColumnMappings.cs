@@ -1,9 +1,6 @@
 using System;
-using System.Collections;
 using System.Collections.Generic;
-using System.IO;
 using TormeVex;
-using TormeVex.ProductGroups;
 
 namespace WeltaRia.Data
 {

@@ -1,7 +1,3 @@
-using System.Collections;
-using System.Collections.Generic;
-using TormeVex;
-using TormeVex.ProductGroups;
 using System;
 using System.IO;
 using System.Runtime.Serialization.Formatters.Binary;

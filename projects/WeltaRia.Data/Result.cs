@@ -1,8 +1,3 @@
-using System.Collections;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex;
-using TormeVex.ProductGroups;
 using System;
 
 namespace WeltaRia.Data

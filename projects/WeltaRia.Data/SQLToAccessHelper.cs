@@ -1,7 +1,3 @@
-using System;
-using System.Collections;
-using System.Collections.Generic;
-using TormeVex.ProductGroups;
 using System.Data;
 using System.IO;
 using TormeVex;

@@ -1,10 +1,3 @@
-using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex;
-using TormeVex.ProductGroups;
-
 namespace WeltaRia.Data
 {
     /// <summary>A series family of a brand: its ID, name and the window sets it holds.</summary>

@@ -1,7 +1,3 @@
-using System;
-using System.IO;
-using TormeVex;
-using TormeVex.ProductGroups;
 using System.Collections;
 using System.Collections.Generic;
 

@@ -1,5 +1,3 @@
-using System;
-
 namespace WeltaRia.Data
 {
     /// <summary>A data access's cache of objects (windows, parametrics) by integer key.</summary>

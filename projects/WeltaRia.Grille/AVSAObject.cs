@@ -1,7 +1,3 @@
-using System;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex.ProductGroups;
 using System.Collections;
 using TormeVex;
 
@@ -10,7 +6,8 @@ namespace WeltaRia
     /// <summary>
     /// What the program hands every PK script object (window set, window, grille, wrapping,
     /// parametric, library, mull group): the brand's data access, the PK library, the settings,
-    /// user and client it runs for, and the property bag the objects share.
+    /// user and client it runs for, and the property bag the objects share; and the answering of
+    /// their questions and dimensions, which records who answered.
     /// </summary>
     public abstract class AVSAObject
     {
@@ -30,6 +27,56 @@ namespace WeltaRia
         public ParadigmPlusAppConfig ParadigmPlusAppConfigTyped
         {
             get { return ParadigmPlusAppConfig; }
+        }
+
+        /// <summary>Answers a dimension of the window set and records who answered it.</summary>
+        public virtual void TrackDimensionChange(Dimension dimension, Answer answer, AnsweredBy answeredBy)
+        {
+            dimension.SetCurrentAnswerAndAnsweredBy(answer, answeredBy);
+        }
+        /// <summary>Sets up what the PK window set reads from the database; a PK class adds its own.</summary>
+        public virtual void TrackDimensionChange(Dimension dimension, string value, AnsweredBy answeredBy)
+        {
+            Answer answer = dimension.Answers.Find(a => a.BackendName == value);
+            if (answer != null)
+            {
+                dimension.SetCurrentAnswerAndAnsweredBy(answer, answeredBy);
+                return;
+            }
+            float number;
+            if (float.TryParse(value, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out number))
+            {
+                dimension.SetValueAndAnsweredBy(number, answeredBy);
+            }
+        }
+        public virtual void TrackDimensionChange(Dimension dimension, float value, AnsweredBy answeredBy)
+        {
+            dimension.SetValueAndAnsweredBy(value, answeredBy);
+        }
+        /// <summary>Answers a question with a value and records who answered it.</summary>
+        public virtual void TrackQuestionChange(Question question, float value, AnsweredBy answeredBy)
+        {
+            question.CurrentFloatValue = value;
+            question.AnsweredBy = answeredBy;
+        }
+        /// <summary>Answers a question with the answer of that backend name, or with the text as its value.</summary>
+        public virtual void TrackQuestionChange(Question question, string value, AnsweredBy answeredBy)
+        {
+            Answer answer = question.Answers.Find(a => a.BackendName == value);
+            if (answer != null)
+            {
+                question.CurrentAnswer = answer;
+            }
+            else
+            {
+                question.CurrentStringValue = value;
+            }
+            question.AnsweredBy = answeredBy;
+        }
+        public virtual void TrackQuestionChange(Question question, Answer answer, AnsweredBy answeredBy)
+        {
+            question.CurrentAnswer = answer;
+            question.AnsweredBy = answeredBy;
         }
     }
 }

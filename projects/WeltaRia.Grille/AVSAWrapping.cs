@@ -27,33 +27,6 @@ namespace WeltaRia
 
         public int WrapID { get; set; }
 
-        /// <summary>Answers a wrapping question with a value and records who answered it.</summary>
-        public virtual void TrackQuestionChange(Question question, float value, AnsweredBy answeredBy)
-        {
-            question.CurrentFloatValue = value;
-            question.AnsweredBy = answeredBy;
-        }
-
-        public virtual void TrackQuestionChange(Question question, string value, AnsweredBy answeredBy)
-        {
-            Answer answer = question.Answers.Find(a => a.BackendName == value);
-            if (answer != null)
-            {
-                question.CurrentAnswer = answer;
-            }
-            else
-            {
-                question.CurrentStringValue = value;
-            }
-            question.AnsweredBy = answeredBy;
-        }
-
-        public virtual void TrackQuestionChange(Question question, Answer answer, AnsweredBy answeredBy)
-        {
-            question.CurrentAnswer = answer;
-            question.AnsweredBy = answeredBy;
-        }
-
         public virtual void InitDatabaseObjects()
         {
         }

@@ -62,13 +62,6 @@ namespace WeltaRia
         {
         }
 
-        /// <summary>Answers a question with a value and records who answered it.</summary>
-        public virtual void TrackQuestionChange(Question question, float value, AnsweredBy answeredBy)
-        {
-            question.CurrentFloatValue = value;
-            question.AnsweredBy = answeredBy;
-        }
-
         public List<ASubUnit> SubUnits { get; } = new List<ASubUnit>();
 
         public int SeriesID { get; set; }
@@ -122,27 +115,6 @@ namespace WeltaRia
             AWindow copy = (AWindow)MemberwiseClone();
             copy.DataAccess = dataAccess;
             return copy;
-        }
-
-        /// <summary>Answers a question with the answer of that backend name, or with the text as its value.</summary>
-        public virtual void TrackQuestionChange(Question question, string value, AnsweredBy answeredBy)
-        {
-            Answer answer = question.Answers.Find(a => a.BackendName == value);
-            if (answer != null)
-            {
-                question.CurrentAnswer = answer;
-            }
-            else
-            {
-                question.CurrentStringValue = value;
-            }
-            question.AnsweredBy = answeredBy;
-        }
-
-        public virtual void TrackQuestionChange(Question question, Answer answer, AnsweredBy answeredBy)
-        {
-            question.CurrentAnswer = answer;
-            question.AnsweredBy = answeredBy;
         }
 
         public DimensionGroup DimensionGroup { get; set; }

@@ -14,7 +14,6 @@ namespace WeltaRia
     public abstract class AWindowGroup : AVSAObject
     {
 
-
         public WindowsetList WindowSets { get; } = new WindowsetList();
 
         public List<AMullWindowGroup> mullWindowGroups { get; } = new List<AMullWindowGroup>();
@@ -44,32 +43,6 @@ namespace WeltaRia
         public PromotionList AvailablePromotions { get; set; }
 
         public WarrantyList WarrantiesAvailable { get; set; }
-
-        public virtual void TrackDimensionChange(Dimension dimension, Answer answer, AnsweredBy answeredBy)
-        {
-            dimension.SetCurrentAnswerAndAnsweredBy(answer, answeredBy);
-        }
-
-        /// <summary>Answers a dimension with the answer of that backend name, or with the value the text holds.</summary>
-        public virtual void TrackDimensionChange(Dimension dimension, string value, AnsweredBy answeredBy)
-        {
-            Answer answer = dimension.Answers.Find(a => a.BackendName == value);
-            if (answer != null)
-            {
-                dimension.SetCurrentAnswerAndAnsweredBy(answer, answeredBy);
-                return;
-            }
-            float number;
-            if (float.TryParse(value, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out number))
-            {
-                dimension.SetValueAndAnsweredBy(number, answeredBy);
-            }
-        }
-
-        public virtual void TrackDimensionChange(Dimension dimension, float value, AnsweredBy answeredBy)
-        {
-            dimension.SetValueAndAnsweredBy(value, answeredBy);
-        }
 
         public virtual void InitDatabaseObjects()
         {

@@ -74,33 +74,6 @@ namespace WeltaRia
 
         public GrilleQuestionGroup GrilleQuestionGroup { get; set; }
 
-        /// <summary>Answers a dimension of the window set and records who answered it.</summary>
-        public virtual void TrackDimensionChange(Dimension dimension, Answer answer, AnsweredBy answeredBy)
-        {
-            dimension.SetCurrentAnswerAndAnsweredBy(answer, answeredBy);
-        }
-
-        /// <summary>Sets up what the PK window set reads from the database; a PK class adds its own.</summary>
-        public virtual void TrackDimensionChange(Dimension dimension, string value, AnsweredBy answeredBy)
-        {
-            Answer answer = dimension.Answers.Find(a => a.BackendName == value);
-            if (answer != null)
-            {
-                dimension.SetCurrentAnswerAndAnsweredBy(answer, answeredBy);
-                return;
-            }
-            float number;
-            if (float.TryParse(value, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out number))
-            {
-                dimension.SetValueAndAnsweredBy(number, answeredBy);
-            }
-        }
-
-        public virtual void TrackDimensionChange(Dimension dimension, float value, AnsweredBy answeredBy)
-        {
-            dimension.SetValueAndAnsweredBy(value, answeredBy);
-        }
-
         public virtual void InitDatabaseObjects()
         {
         }

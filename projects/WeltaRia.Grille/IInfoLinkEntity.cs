@@ -1,10 +1,3 @@
-using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex;
-using TormeVex.ProductGroups;
-
 namespace WeltaRia
 {
     /// <summary>An object that carries an info link: the page, tool tip and icon it links to.</summary>

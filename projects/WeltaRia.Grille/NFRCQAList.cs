@@ -1,6 +1,4 @@
-using System.Collections;
 using TormeVex;
-using TormeVex.ProductGroups;
 using System;
 using System.Collections.Generic;
 using System.IO;

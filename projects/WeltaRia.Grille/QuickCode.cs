@@ -1,10 +1,4 @@
-using System.IO;
 using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.Drawing;
-using TormeVex;
-using TormeVex.ProductGroups;
 
 namespace WeltaRia
 {

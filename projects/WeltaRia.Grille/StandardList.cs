@@ -1,9 +1,4 @@
-using System;
-using System.Collections;
-using System.IO;
 using TormeVex;
-using TormeVex.ProductGroups;
-using System.Collections.Generic;
 
 namespace WeltaRia
 {

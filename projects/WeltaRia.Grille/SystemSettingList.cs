@@ -1,8 +1,3 @@
-using System;
-using System.Collections;
-using System.IO;
-using TormeVex;
-using TormeVex.ProductGroups;
 using System.Collections.Generic;
 
 namespace WeltaRia

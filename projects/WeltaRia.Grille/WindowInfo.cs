@@ -1,10 +1,3 @@
-using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex;
-using TormeVex.ProductGroups;
-
 namespace WeltaRia
 {
     /// <summary>A window's name and IDs, as a list of windows shows it.</summary>

@@ -1,5 +1,3 @@
-using System.Collections;
-using System.IO;
 using System;
 using System.Collections.Generic;
 using TormeVex.ProductGroups;

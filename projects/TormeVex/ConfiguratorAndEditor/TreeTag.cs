@@ -1,9 +1,3 @@
-using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex.ProductGroups;
-
 namespace TormeVex.ConfiguratorAndEditor
 {
     /// <summary>A tag of a product tree node that the user's security hides.</summary>

@@ -1,8 +1,4 @@
-using System;
-using System.Collections;
 using System.Collections.Generic;
-using System.IO;
-using TormeVex.ProductGroups;
 
 namespace TormeVex.ConfiguratorAndEditor
 {

@@ -1,9 +1,3 @@
-using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex.ProductGroups;
-
 namespace TormeVex.NameValue
 {
     /// <summary>A name with its integer ID.</summary>

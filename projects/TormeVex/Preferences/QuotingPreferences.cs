@@ -1,9 +1,3 @@
-using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex.ProductGroups;
-
 namespace TormeVex.Preferences
 {
     /// <summary>Quoting preference settings shared by the program: whether preference names are also matched untranslated.</summary>

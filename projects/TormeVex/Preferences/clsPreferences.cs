@@ -1,7 +1,3 @@
-using System.Collections;
-using System.Collections.Generic;
-using System.IO;
-using TormeVex.ProductGroups;
 using System;
 
 namespace TormeVex.Preferences

@@ -1,11 +1,3 @@
-using System.IO;
-using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.Drawing;
-using TormeVex;
-using TormeVex.ProductGroups;
-
 namespace WeltaRia.DoorModels
 {
     /// <summary>A preset of a door model.</summary>

@@ -1,11 +1,3 @@
-using System.IO;
-using System;
-using System.Collections;
-using System.Collections.Generic;
-using System.Drawing;
-using TormeVex;
-using TormeVex.ProductGroups;
-
 namespace WeltaRia.DoorModels
 {
     /// <summary>A range of values a door model preset allows.</summary>
