@@ -307,8 +307,9 @@ namespace WeltaRia.Data
         /// <summary>
         /// Gets the transformation PKInfo for the Current Brand
         /// </summary>
+        /// <param name="cpDatabaseLocation">The local database file, or the server connection string, that holds it.</param>
         /// <returns>The transformation PKInfoInfo as a nested list for the Current Brand</returns>
-        TransformationPKInfoList GetTransformationPKInfo();
+        TransformationPKInfoList GetTransformationPKInfo(string cpDatabaseLocation);
 
         /// <summary>
         /// Gets the ProductFilterRuleVersion for the selected brand
@@ -457,5 +458,22 @@ namespace WeltaRia.Data
         /// When Keyword Search is enabled, client apps will not render any tiles in the product list UI that are not returned from this method.
         /// </remarks>
         HashSet<int> GetProductListTilesMatchingKeywordText(int productListId, string textToMatch);
+
+        /// <summary>The PK library object of the brand.</summary>
+        object GetLibrary();
+        ZALDETIA.User.clsUser UserObject { get; }
+        string WorkingPath { get; set; }
+        string OperatingPath { get; set; }
+        string AppDomainPrivatePath { get; set; }
+        object PKDataCache { set; }
+        PricingVersions PricingVersion { get; set; }
+        string AppPath { get; set; }
+        string AppMDBPath { get; set; }
+        string AppImagesPath { get; set; }
+        string ConfiguratorPath { get; set; }
+        string PKPath { get; set; }
+        string PKMDBPath { get; set; }
+        bool InSunRoomConfigurator { get; set; }
+        string ConfiguratorImagesPath { get; set; }
     }
 }

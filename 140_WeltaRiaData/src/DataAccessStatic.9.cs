@@ -4,10 +4,6 @@ using System.Text;
 using System.Data;
 
 using TormeVex;
-using WeltaRia.DataAccessInterface;
-using WeltaRia.DataAccessInterface.Navigation;
-using WeltaRia.DataAccessInterface.Settings;
-using WeltaRia.InterfaceClasses;
 using ZALDETIA.LocalDataAccess;
 
 namespace WeltaRia.Data
@@ -112,7 +108,7 @@ namespace WeltaRia.Data
 					// cannot escape the AND chain. Selecting None also matches rows where
 					// ProductConfigurationID is NULL, and None's own value stays in the IN list.
 					sql += "(";
-					if (ProductConfigurations.Contains(ParadigmPlus.ProductConfigurations.None))
+					if (ProductConfigurations.Contains(WeltaRia.ProductConfigurations.None))
 					{
 						sql += "ProductConfigurationID IS NULL OR ";
 					}

@@ -1,15 +1,20 @@
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using TormeVex;
+using TormeVex.ProductGroups;
 using System;
 
 namespace WeltaRia
 {
     /// <summary>A grille application (grille type) and its questions.</summary>
-    public abstract class AGrilleApp
+    public abstract class AGrilleApp : AVSAObject, TormeVex.ProductGroups.ProductGroupInterface
     {
         public Guid ID { get; set; } = Guid.NewGuid();
         public int GAI { get; set; }
         public string DisplayName { get; set; }
         public bool Visible { get; set; } = true;
-        public QuestionList Questions { get; } = new QuestionList();
+        public QuestionList Questions { get; set; } = new QuestionList();
 
         /// <summary>Sets the application up for the window it was picked for.</summary>
         public abstract void Initialize();
@@ -27,6 +32,54 @@ namespace WeltaRia
         public void TrackQuestionChange(Question question, Answer answer)
         {
             question.CurrentAnswer = answer;
+        }
+
+        public string Moniker { get; set; }
+
+        public float BarThickness { get; set; }
+
+        public float ExteriorOffset { get; set; }
+
+        public float InteriorOffset { get; set; }
+
+        public float InternalOffset { get; set; }
+
+        public float LightSpeedOffsetHead { get; set; }
+
+        public float LightSpeedOffsetSide { get; set; }
+
+        public float MinDistance { get; set; }
+
+        public bool TDL { get; set; }
+
+        public int Order { get; set; }
+
+        public string HelpImage { get; set; }
+
+        public string HelpDescription { get; set; }
+
+        public string HoverText { get; set; }
+
+        public TormeVex.ProductGroups.clsProductGroup ActiveProductGroup { get; set; }
+
+        public FilteringTypes FilterType { get; set; }
+
+        /// <summary>A copy of the grille application for another data access.</summary>
+        public virtual AGrilleApp Clone(WeltaRia.Data.IDataAccess dataAccess)
+        {
+            AGrilleApp copy = (AGrilleApp)MemberwiseClone();
+            copy.DataAccess = dataAccess;
+            return copy;
+        }
+
+        /// <summary>Sets up what the PK grille application reads from the database for window WID; a PK class adds its own.</summary>
+        public virtual void InitDatabaseObjects(int WID)
+        {
+        }
+
+        public AGrilleApp Clone()
+        {
+            return Clone(DataAccess);
         }
     }
 }

@@ -1,10 +1,13 @@
+using System.Collections;
+using System.Drawing;
+using TormeVex.ProductGroups;
 using System;
 using System.Collections.Generic;
 using TormeVex;
 
 namespace WeltaRia
 {
-    public class Question
+    public class Question : TormeVex.ProductGroups.ProductGroupInterface, IInfoLinkEntity
     {
         public Guid QuestionID { get; set; } = Guid.NewGuid();
         public string BackendName { get; set; }
@@ -13,7 +16,7 @@ namespace WeltaRia
         public bool Visible { get; set; } = true;
         public bool Locked { get; set; }
         public StopTypeEnum StopType { get; set; }
-        public AnswerList Answers { get; } = new AnswerList();
+        public AnswerList Answers { get; set; } = new AnswerList();
         public Answer CurrentAnswer { get; set; }
         public float CurrentFloatValue { get; set; }
         public string CurrentStringValue { get; set; } = "";
@@ -29,5 +32,83 @@ namespace WeltaRia
         {
             return (Question)MemberwiseClone();
         }
+
+        public TormeVex.ProductGroups.clsProductGroup ActiveProductGroup { get; set; }
+
+        public FilteringTypes FilterType { get; set; }
+
+        public bool HasHelp { get; set; }
+
+        public AnsweredBy AnsweredBy { get; set; }
+
+        public bool UOMConversion { get; set; }
+
+        public bool DefaultVisible { get; set; }
+
+        public bool IncludeInAttributeDisplay { get; set; }
+
+        public bool CheckConsistency { get; set; }
+
+        public bool InconsistencyCheckLocked { get; set; }
+
+        public int QuestionOrder { get; set; }
+
+        public bool ExcludeFromHash { get; set; }
+
+        public StopTypeEnum UnansweredStopType { get; set; }
+
+        public string InfoLinkIconURL { get; set; }
+
+        public string InfoLinkURL { get; set; }
+
+        public string MarketingText { get; set; }
+
+        public bool DefinesStandard { get; set; }
+
+        public bool AllowDrawingPreview { get; set; }
+
+        public bool CausesRedraw { get; set; }
+
+        public CommonLogicValues CommonLogicValue { get; set; }
+
+        public bool DeletesGlass { get; set; }
+
+        public string DefaultAnswer { get; set; }
+
+        public LayoutQuestionTypes LayoutQuestionType { get; set; }
+
+        public string PreferredAnswer { get; set; }
+
+        public string PreferredAnswerValue { get; set; }
+
+        /// <summary>The preferred answer: the answer of the preferred name, else the preferred value; false when there is none.</summary>
+        public bool GetPreferredAnswer(out Answer answer, out string stringValue, out float floatValue)
+        {
+            answer = string.IsNullOrEmpty(PreferredAnswer) ? null : Answers.Find(a => a.BackendName == PreferredAnswer);
+            stringValue = PreferredAnswerValue ?? PreferredAnswer;
+            float.TryParse(PreferredAnswerValue, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out floatValue);
+            return answer != null || !string.IsNullOrEmpty(PreferredAnswer);
+        }
+
+        public bool PreserveOnTransform { get; set; }
+
+        public bool RequireAllUnitsInWindowSetSelected { get; set; }
+
+        /// <summary>Answers the question with its default answer; with applyUnansweredAnswer an unanswered question takes the first visible answer when it has no default.</summary>
+        public void SetDefaultAnswer(bool applyUnansweredAnswer = false)
+        {
+            Answer answer = string.IsNullOrEmpty(DefaultAnswer) ? null : Answers.Find(a => a.BackendName == DefaultAnswer);
+            if (answer == null && applyUnansweredAnswer && CurrentAnswer == null)
+            {
+                answer = Answers.Find(a => a.Visible);
+            }
+            if (answer != null)
+            {
+                CurrentAnswer = answer;
+                AnsweredBy = AnsweredBy.Default;
+            }
+        }
+
+        public string InfoLinkToolTipMessage { get; set; }
     }
 }

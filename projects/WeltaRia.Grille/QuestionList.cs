@@ -19,5 +19,34 @@ namespace WeltaRia
                 copy.Add(question.Clone());
             return copy;
         }
+
+        /// <summary>Adds the questions of other that this list does not hold (by ID).</summary>
+        public void Merge(QuestionList other)
+        {
+            if (other == null)
+            {
+                return;
+            }
+            foreach (Question question in other)
+            {
+                if (!Exists(q => q.QuestionID == question.QuestionID))
+                {
+                    Add(question);
+                }
+            }
+        }
+
+        public QuestionList()
+        {
+        }
+
+        public QuestionList(IEnumerable<Question> questions) : base(questions)
+        {
+        }
+
+        public Question this[System.Guid id]
+        {
+            get { return Find(q => q.QuestionID == id); }
+        }
     }
 }

@@ -1,0 +1,9 @@
+using System.Collections.Generic;
+
+namespace TormeVex.NameValue
+{
+    /// <summary>Names with their integer IDs.</summary>
+    public class NameIDList : System.Collections.Generic.List<NameID>
+    {
+    }
+}

@@ -1,0 +1,9 @@
+using System.Collections.Generic;
+
+namespace WeltaRia
+{
+    /// <summary>Answers kept apart from their questions.</summary>
+    public class DetachedAnswerList : List<DetachedAnswer>
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    /// <summary>The mull window groups of a window set.</summary>
+    public class MullWindowGroups
+    {
+    }
+}

@@ -1,0 +1,15 @@
+using System;
+
+namespace WeltaRia
+{
+    /// <summary>A system setting of a window set: its name and value.</summary>
+    public class SystemSetting
+    {
+
+        public Guid ID { get; set; }
+
+        public float Value { get; set; }
+
+        public string Name { get; set; }
+    }
+}

@@ -1,8 +1,0 @@
-namespace WeltaRia
-{
-    /// <summary>The shape of a unit (the product database's numbering).</summary>
-    public enum WindowTypes
-    {
-        NotSet = 0
-    }
-}
