@@ -181,13 +181,13 @@ namespace ObbeLor
                 sDescription = row["Description"].ToString().Replace(",", ".");
                 sBackOffice = row["BackOffice"].ToString();
                 sPriceMethod = string.Empty;
-                PriceMethods PriceMethod = PriceMethods.NONE;
+                PriceMethods PriceMethod = PriceMethods.None;
                 if (row["PriceMethod"] != DBNull.Value && !string.IsNullOrEmpty(row["PriceMethod"].ToString()))
                 {
                     // Enum.Parse throws on a text that names no PriceMethods member; the exception
                     // ends DoWork and is shown through e.Error in RunWorkerCompleted.
                     PriceMethod = (PriceMethods)Enum.Parse(typeof(PriceMethods), row["PriceMethod"].ToString());
-                    if (PriceMethod != PriceMethods.NONE)
+                    if (PriceMethod != PriceMethods.None)
                     {
                         sPriceMethod = PriceMethod.ToString();
                     }
@@ -268,7 +268,7 @@ namespace ObbeLor
             {
                 filter.BackOffice = this.txtBackOffice.Text;
             }
-            // Index 0 holds the empty entry added for PriceMethods.NONE, so selecting it leaves
+            // Index 0 holds the empty entry added for PriceMethods.None, so selecting it leaves
             // the price method filter unset.
             if (this.cbPriceMethod.SelectedIndex > 0)
             {
@@ -348,9 +348,9 @@ namespace ObbeLor
         {
             foreach (PriceMethods method in Enum.GetValues(typeof(PriceMethods)))
             {
-                if (method == PriceMethods.NONE)
+                if (method == PriceMethods.None)
                 {
-                    // NONE is shown as an empty entry so that it sits at index 0 and acts as "no
+                    // None is shown as an empty entry so that it sits at index 0 and acts as "no
                     // filter".
                     this.cbPriceMethod.Items.Add(string.Empty);
                 }

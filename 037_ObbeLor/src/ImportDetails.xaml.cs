@@ -542,7 +542,7 @@ namespace ObbeLor
 
                         DiscountEditorAuditLog oRecord = new DiscountEditorAuditLog()
                         {
-                            Action = AuditLogStatus.Create,
+                            Action = AuditLogStatus.Add,
                             UserID = this.m_gUserID,
                             ClientID = oDiscount.ClientID,
                             DiscountID = oDiscount.DiscountID,

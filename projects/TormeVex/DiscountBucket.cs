@@ -13,25 +13,25 @@ namespace TormeVex
     {
         private const short m_iBinarySerializeVersion = 1;
 
-        public int DiscountBucketID { get; set; }
+        public int DiscountBucketID;
 
-        public string Name { get; set; }
+        public string Name;
 
         public Guid DiscountID { get; set; }
 
         public int TreeID { get; set; }
 
-        public float DiscountPercent { get; set; }
+        public float DiscountPercent;
 
-        public float LowThreshold { get; set; }
+        public float LowThreshold;
 
-        public float HighThreshold { get; set; }
+        public float HighThreshold;
 
         public byte Priority { get; set; }
 
-        public DateTime StartDate { get; set; }
+        public DateTime StartDate;
 
-        public DateTime EndDate { get; set; }
+        public DateTime EndDate;
 
         /// <summary>One DiscountBucket element with the fields as attributes, in invariant culture.</summary>
         public void GetSerialization(XmlWriter writer)

@@ -557,7 +557,7 @@ namespace ObbeLor.ViewModels
                             {
                                 DiscountEditorAuditLog log = new DiscountEditorAuditLog()
                                 {
-                                    Action = AuditLogStatus.Deleted,
+                                    Action = AuditLogStatus.Delete,
                                     UserID = m_gUserID,
                                     ClientID = m_originalClientDiscount.ClientID,
                                     DiscountID = m_originalClientDiscount.SelectedDiscount.DiscountID,

@@ -37,8 +37,8 @@ namespace ObbeLor.ViewModels
     #endregion Fields
 
     /// <summary>
-    /// Maps display text to price method. PriceMethods.Unknown is stored under the empty string key
-    /// so a blank choice maps back to Unknown.
+    /// Maps display text to price method. PriceMethods.None is stored under the empty string key
+    /// so a blank choice maps back to None.
     /// </summary>
     public Dictionary<string, PriceMethods> AllPriceMethods { get; set; }
 
@@ -64,11 +64,11 @@ namespace ObbeLor.ViewModels
 
       m_discountListEnabled = false;
       AllPriceMethods = new Dictionary<string, PriceMethods>();
-      // Adding to a Dictionary throws on a duplicate key, so every enum name other than Unknown
+      // Adding to a Dictionary throws on a duplicate key, so every enum name other than None
       // must be distinct.
       foreach (PriceMethods pm in Enum.GetValues(typeof(PriceMethods)))
       {
-        if (pm == PriceMethods.Unknown)
+        if (pm == PriceMethods.None)
         {
           AllPriceMethods.Add("", pm);
         }
@@ -290,7 +290,7 @@ namespace ObbeLor.ViewModels
               {
                 DiscountEditorAuditLog log = new DiscountEditorAuditLog
                 {
-                  Action = AuditLogStatus.Deleted,
+                  Action = AuditLogStatus.Delete,
                   UserID = this.m_gUserID,
                   ClientID = discountToBackup.ClientID,
                   DiscountID = this.m_oSelectedClientCompanyDiscount.Item.SelectedDiscount.DiscountID,

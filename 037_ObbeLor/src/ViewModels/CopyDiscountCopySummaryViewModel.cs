@@ -11,7 +11,6 @@ using Microsoft.Win32;
 
 using TormeVex;
 using TormeVex.WPF;
-using TormeVex.WPF.MVVM;
 
 using GarbeLia;
 

@@ -4,7 +4,6 @@ using System.Windows;
 
 using TormeVex;
 using TormeVex.WPF;
-using TormeVex.WPF.MVVM;
 
 using GarbeLia;
 
