@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict On
 Imports TormeVex
-Imports ZALDETIA[Interface]
+Imports ZALDETIA.[Interface]
 Imports WeltaRia
 Partial Public Class SharedLibrary
     Inherits VSAPKLibrary

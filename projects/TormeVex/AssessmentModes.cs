@@ -1,0 +1,8 @@
+namespace WeltaRia
+{
+    /// <summary>Whether, and how, a configurator session runs as an assessment.</summary>
+    public enum AssessmentModes
+    {
+        None
+    }
+}

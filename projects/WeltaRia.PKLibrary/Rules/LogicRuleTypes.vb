@@ -1,0 +1,6 @@
+Public Enum LogicRuleTypes
+  NotSpecified
+  Compare
+  Conjunction
+  IfThenElse
+End Enum

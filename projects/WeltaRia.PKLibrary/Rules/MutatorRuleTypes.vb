@@ -1,0 +1,4 @@
+Public Enum MutatorRuleTypes
+  NotSpecified
+  SubRoutineMutator
+End Enum

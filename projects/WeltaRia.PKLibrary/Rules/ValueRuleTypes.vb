@@ -1,0 +1,6 @@
+Public Enum ValueRuleTypes
+  NotSpecified
+  StaticValue
+  Custom
+  FunctionLookup
+End Enum
