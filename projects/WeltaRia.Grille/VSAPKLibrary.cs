@@ -1,9 +1,13 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using TormeVex;
+using TormeVex.ProductGroups;
+
 namespace WeltaRia
 {
-    /// <summary>
-    /// The base of the PK library's script classes (CSSharedFunctions, the question filters,
-    /// pricing, bills of materials...); the program creates one when it runs without PK DLLs.
-    /// </summary>
+    /// <summary>The generic PK class library, made when the PK has none.</summary>
     public class VSAPKLibrary : AVSAPKLibrary
     {
     }
