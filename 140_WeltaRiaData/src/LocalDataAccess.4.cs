@@ -7,6 +7,7 @@ using System.Data;
 using TormeVex;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia;
+using CommonLibrary = TormeVex;
 
 namespace WeltaRia.Data {
 	/// <summary>
@@ -772,11 +773,11 @@ namespace WeltaRia.Data {
 			bool cannotUse = true;
 			string select = "SELECT ";
 			// MsSql
-			if (m_ProviderType == DataProviderType.MsSqlServer) {
+			if (m_ProviderType == DataProviderType.SqlServer) {
 				select += "TOP 1 ";
 			}
 			select += "DimensionID From Dimensions";
-			if (m_ProviderType == DataProviderType.SqLite) {
+			if (m_ProviderType == DataProviderType.SQLite) {
 				select += " LIMIT 1";
 			}
 			using (System.Data.Common.DbCommand oCommand = DBFactory.GetCommand(m_ProviderType, select, pplusConn)) {
@@ -847,13 +848,13 @@ namespace WeltaRia.Data {
 						// DefinesStandard is stored as a number. Only 1 counts as true, and any
 						// other value, including 2, reads as false. A null value would throw here.
 						dim.DefinesStandard = Convert.ToInt32(oReader["DefinesStandard"]) == 1;
-						((TormeVex.ZALDETIAArrayList3)dims).Add(dim);
+						dims.Add(dim);
 					} // while
 				}
 			} // using
 			
 			// Answers are loaded after the reader closes, because they use the same connection.
-			DataAccessStatic.LoadDimensionAnswers(window.WID, dims, TranslationTables.eWDATranslations, false, pplusConn, this.m_eCurrentSchemaVersion, m_bEnableTranslator, m_oTranslator);
+			DataAccessStatic.LoadDimensionAnswers(window.WID, dims, TranslationTables.Window_Dimensions, false, pplusConn, this.m_eCurrentSchemaVersion, m_bEnableTranslator, m_oTranslator);
 
 			window.Dimensions = dims;
 			DataAccessTraceHelper.EndDebugTrace(m_oAppConfig);
@@ -873,14 +874,14 @@ namespace WeltaRia.Data {
 			using (System.Data.Common.DbCommand oCommand = DBFactory.GetCommand(m_ProviderType, SQLCommand, pplusConn)) {
 				using (System.Data.Common.DbDataReader oReader = (System.Data.Common.DbDataReader)oCommand.ExecuteReader()) {
 					while (oReader.Read()) {
-						((TormeVex.ZALDETIAArrayList3)dims).Add(LoadDimensionReader(oReader, TranslationTables.eWSDimensionTranslations, false));
+						dims.Add(LoadDimensionReader(oReader, TranslationTables.eWSDimensionTranslations, false));
 					}
 				}
 			} // using
 
 			// The dimension rows must be read before the answers are attached. Dimension order
 			// follows DimensionOrder.
-			DataAccessStatic.LoadDimensionAnswers(WSID, dims, TranslationTables.eWSDATranslations, false, pplusConn, this.m_eCurrentSchemaVersion, m_bEnableTranslator, m_oTranslator);
+			DataAccessStatic.LoadDimensionAnswers(WSID, dims, TranslationTables.Dimensions, false, pplusConn, this.m_eCurrentSchemaVersion, m_bEnableTranslator, m_oTranslator);
 			return dims;
 		} // GetWindowSetDimensions()
 
@@ -898,7 +899,7 @@ namespace WeltaRia.Data {
 			using (System.Data.Common.DbCommand oCommand = DBFactory.GetCommand(m_ProviderType, SQLCommand, pplusConn)) {
 				using (System.Data.Common.DbDataReader oReader = (System.Data.Common.DbDataReader)oCommand.ExecuteReader()) {
 					while (oReader.Read()) {
-						((TormeVex.ZALDETIAArrayList3)dims).Add(LoadDimensionReader(oReader, TranslationTables.eWGDimensionTranslations, false));
+						dims.Add(LoadDimensionReader(oReader, TranslationTables.eWGDimensionTranslations, false));
 					} // while
 				}
 			} // using

@@ -15,7 +15,6 @@ using TormeVex.CentralizedProductFiltering;
 using TormeVex.NameValue;
 using TormeVex.ProductGroups;
 using WeltaRia;
-using WeltaRia.AttributeQARelationshipClasses;
 using ZALDETIA.StockUnitDataAccess;
 
 namespace WeltaRia.Data
@@ -835,7 +834,7 @@ namespace WeltaRia.Data
                             // A NULL DisplayName makes GetString throw.
                             rootNode.Name = rdr.GetString(1);
 
-                            rootNode.SetTreeType(InTreeTypes.RetailCategories);
+                            rootNode.SetTreeType(InTreeTypes.RetailProductCategory);
 
                             productCategories.Add(rootNode);
                         }

@@ -1,0 +1,19 @@
+using System.Collections.Generic;
+
+namespace WeltaRia.Data
+{
+    /// <summary>A group of preferences.</summary>
+    public class PreferenceGroup
+    {
+
+        public string BackendName { get; set; }
+
+        public string GroupName { get; set; }
+
+        public int BrandID { get; set; }
+
+
+
+        public List<clsPrefHeader> Headers { get; } = new List<clsPrefHeader>();
+    }
+}

@@ -1,0 +1,10 @@
+namespace WeltaRia.Data
+{
+    /// <summary>The kinds of product tree node.</summary>
+    public enum TreeNodeType
+    {
+        Normal,
+        RetailGroup,
+        WindowSet
+    }
+}

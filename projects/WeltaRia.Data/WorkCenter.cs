@@ -1,0 +1,7 @@
+namespace WeltaRia.Data
+{
+    /// <summary>A work center read from the brand database.</summary>
+    public class WorkCenter : AWorkCenter
+    {
+    }
+}

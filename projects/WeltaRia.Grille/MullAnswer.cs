@@ -1,0 +1,18 @@
+namespace WeltaRia
+{
+    /// <summary>An answer of a mull.</summary>
+    public class MullAnswer : Answer
+    {
+
+
+
+        public MullTypes mullType { get; set; }
+
+
+
+
+
+
+
+    }
+}
