@@ -1032,7 +1032,7 @@ Partial Public Class SharedLibrary
         ''' no question qualified, or when QuestionList is empty. This is a different sense from
         ''' ValidateQuestion, where True means the question ends up valid.
         ''' </summary>
-        Public Shared Function ValidateAllQuestions(SourceWindow As AWindow, QuestionList As QuestionList) As Boolean
+        Public Overloads Shared Function ValidateAllQuestions(SourceWindow As AWindow, QuestionList As QuestionList) As Boolean
             Dim _returnValue As Boolean = False
 
             For Each currentQuestion As Question In QuestionList
@@ -1092,7 +1092,7 @@ Partial Public Class SharedLibrary
         ''' replaced, and nothing is cleared when no visible answer exists. Changes to one overload
         ''' need to be mirrored in the other.
         ''' </summary>
-        Public Shared Function ValidateAllQuestions(SourceWrapping As AVSAWrapping, QuestionList As QuestionList) As Boolean
+        Public Overloads Shared Function ValidateAllQuestions(SourceWrapping As AVSAWrapping, QuestionList As QuestionList) As Boolean
             Dim _returnValue As Boolean = False
 
             For Each currentQuestion As Question In QuestionList

@@ -11,17 +11,17 @@ Partial Public Class SharedLibrary
 
     Partial Public Class QnAHelpers
 #Region "SetVisibility"
-        Public Shared Sub SetVisibility(ByVal SourceQuestionGroup As QuestionGroup, ByVal QuestionName As String, ByVal AnswerName As String, ByVal Visible As Boolean)
+        Public Overloads Shared Sub SetVisibility(ByVal SourceQuestionGroup As QuestionGroup, ByVal QuestionName As String, ByVal AnswerName As String, ByVal Visible As Boolean)
             ' A question that does not exist is a silent no-op, with nothing changed and no
             ' error.
             If QuestionExists(SourceQuestionGroup, QuestionName) Then SetVisibility(SourceQuestionGroup.Questions(QuestionName), AnswerName, Visible)
         End Sub
-        Public Shared Sub SetVisibility(ByVal SourceWindow As AWindow, ByVal QuestionGroupName As String, ByVal QuestionName As String, ByVal AnswerName As String, ByVal Visible As Boolean)
+        Public Overloads Shared Sub SetVisibility(ByVal SourceWindow As AWindow, ByVal QuestionGroupName As String, ByVal QuestionName As String, ByVal AnswerName As String, ByVal Visible As Boolean)
             ' The call is forwarded to the question-group overload only when the group check
             ' passes. Otherwise nothing changes.
             If QuestionGroupExists(SourceWindow.QuestionGroups(QuestionGroupName)) Then SetVisibility(SourceWindow.QuestionGroups(QuestionGroupName), QuestionName, AnswerName, Visible)
         End Sub
-        Public Shared Sub SetVisibility(ByVal SourceWindowGroup As AWindowGroup, ByVal DimensionName As String, ByVal AnswerName As String, ByVal Visible As Boolean)
+        Public Overloads Shared Sub SetVisibility(ByVal SourceWindowGroup As AWindowGroup, ByVal DimensionName As String, ByVal AnswerName As String, ByVal Visible As Boolean)
             ' Answer visibility is set only when the named dimension exists on the window
             ' group.
             If DimensionExists(SourceWindowGroup, DimensionName) Then SetVisibility(SourceWindowGroup.Dimensions(DimensionName), AnswerName, Visible)
