@@ -6,5 +6,7 @@ namespace WeltaRia
     /// </summary>
     public abstract class AVSAPKLibrary
     {
+        /// <summary>The PK library object whose data access and settings the class reads.</summary>
+        public AVSALibrary LibraryObject { get; set; }
     }
 }

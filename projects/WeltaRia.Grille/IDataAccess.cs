@@ -27,6 +27,9 @@ namespace WeltaRia.Data
         /// <summary>The brand's product groups, by key.</summary>
         System.Collections.Hashtable ProductGroups { get; }
 
+        /// <summary>The connection string of the PK database, which the PK library's own queries open.</summary>
+        string ConnectionString { get; }
+
         /// <summary>The wrapping class of the wrap ID, which a window group mulls with.</summary>
         object GetMullWindowGroupClass(int WrapID);
     }

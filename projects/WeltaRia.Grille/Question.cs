@@ -18,6 +18,13 @@ namespace WeltaRia
         public StopTypeEnum StopType { get; set; }
         public AnswerList Answers { get; set; } = new AnswerList();
         public Answer CurrentAnswer { get; set; }
+
+        /// <summary>The backend name of the current answer; "" when there is none.</summary>
+        public string CurrentAnswerBackendName
+        {
+            get { return CurrentAnswer == null ? "" : CurrentAnswer.BackendName; }
+        }
+
         public float CurrentFloatValue { get; set; }
         public string CurrentStringValue { get; set; } = "";
 

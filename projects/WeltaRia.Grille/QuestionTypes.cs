@@ -11,6 +11,14 @@ namespace WeltaRia
         Alphanumeric,
         SingleList,
         MultiList,
-        YesNo
+        YesNo,
+        FLOAT,
+        TEXT,
+        LIST,
+        LOOKUP,
+        SelectionQuestion,
+        ImageQuestion,
+        NumberQuestion,
+        PickListQuestion
     }
 }

@@ -64,6 +64,12 @@ Public Class WindowGroupTests
             End Get
         End Property
 
+        Public ReadOnly Property ConnectionString As String Implements WeltaRia.Data.IDataAccess.ConnectionString
+            Get
+                Return ""
+            End Get
+        End Property
+
         Public Function GetStainedGlassList() As ArrayList Implements WeltaRia.Data.IDataAccess.GetStainedGlassList
             Return New ArrayList
         End Function

@@ -24,6 +24,7 @@ namespace WeltaRia.ZALRAZO.Tests
             public bool CreatingPKCache { get; set; }
             public int CurrentBrandID { get { return 0; } }
             public Hashtable ProductGroups { get { return new Hashtable(); } }
+            public string ConnectionString { get { return ""; } }
             public object GetGrilleAppClass(int GAI, string monikeranddll) { return null; }
             public object GetGrillePatternClass(int GPI, string monikeranddll) { return null; }
             public object GetMullWindowGroupClass(int WrapID) { return null; }

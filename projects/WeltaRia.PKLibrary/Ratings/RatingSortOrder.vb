@@ -1,0 +1,6 @@
+''' <summary>The order the rating sorters put rules and filters in.</summary>
+Public Enum RatingSortOrder
+  None
+  Ascending
+  Descending
+End Enum
