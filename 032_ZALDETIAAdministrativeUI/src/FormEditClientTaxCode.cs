@@ -5,6 +5,7 @@ using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using TormeVex;
 using TormeVex.Inventory;
+using CommonLibrary = TormeVex;
 
 namespace ZALDETIA.AdministrativeUI
 {
@@ -218,16 +219,16 @@ namespace ZALDETIA.AdministrativeUI
 			// This is g2 / (1 + g1/100) in percent, where g1 and g2 are the stored group totals.
 			// It undoes the scaling done in SaveData. For example, a stored g1 of 6 and a stored
 			// g2 of 10.6 give (0.106 + 1.06) / 1.06 - 1 = 0.1, so 10.
-			double originalTotalTax = ((m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Group2) / 100 + (1 + m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Group1) / 100))
-				/ (1 + m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Group1) / 100) - 1) * 100;
+			double originalTotalTax = ((m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax2) / 100 + (1 + m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax1) / 100))
+				/ (1 + m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax1) / 100) - 1) * 100;
 
 			this.textBoxCity.Text = m_oClientTaxCode.City;
-			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.CityGroup == ClientTaxCodeGroups.Group2)
+			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.CityGroup == ClientTaxCodeGroups.Tax2)
 			{
 				// When group two is multiplicative, a rate in group two is shown as its share of
 				// the stored group two total times the unscaled total. A stored 10.6 that is the
 				// whole group therefore shows as 10, the value the user typed.
-				this.textBoxCityRate.Text = (((m_oClientTaxCode.CityRate / 100) / (m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Group2) / 100) * originalTotalTax)).ToString();
+				this.textBoxCityRate.Text = (((m_oClientTaxCode.CityRate / 100) / (m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax2) / 100) * originalTotalTax)).ToString();
 			}
 			else
 			{
@@ -235,9 +236,9 @@ namespace ZALDETIA.AdministrativeUI
 			}
 
 			this.textBoxCounty.Text = m_oClientTaxCode.County;
-			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.CountyGroup == ClientTaxCodeGroups.Group2)
+			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.CountyGroup == ClientTaxCodeGroups.Tax2)
 			{
-				this.textBoxCountyRate.Text = (((m_oClientTaxCode.CountyRate / 100) / (m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Group2) / 100) * originalTotalTax)).ToString();
+				this.textBoxCountyRate.Text = (((m_oClientTaxCode.CountyRate / 100) / (m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax2) / 100) * originalTotalTax)).ToString();
 			}
 			else
 			{
@@ -246,17 +247,17 @@ namespace ZALDETIA.AdministrativeUI
 
 			this.textBoxName.Text = m_oClientTaxCode.Name;
 			this.textBoxState.Text = m_oClientTaxCode.State;
-			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.StateGroup == ClientTaxCodeGroups.Group2)
+			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.StateGroup == ClientTaxCodeGroups.Tax2)
 			{
-				this.textBoxStateRate.Text = ((m_oClientTaxCode.StateRate / 100) / (m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Group2) / 100) * originalTotalTax).ToString();
+				this.textBoxStateRate.Text = ((m_oClientTaxCode.StateRate / 100) / (m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax2) / 100) * originalTotalTax).ToString();
 			}
 			else
 			{
 				this.textBoxStateRate.Text = m_oClientTaxCode.StateRate.ToString();
 			}
-			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.OtherGroup == ClientTaxCodeGroups.Group2)
+			if (m_oClientTaxCode.GroupTwoMultiplicative & m_oClientTaxCode.OtherGroup == ClientTaxCodeGroups.Tax2)
 			{
-				this.textBoxOtherRate.Text = (((m_oClientTaxCode.OtherRate / 100) / (m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Group2) / 100) * originalTotalTax)).ToString();
+				this.textBoxOtherRate.Text = (((m_oClientTaxCode.OtherRate / 100) / (m_oClientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax2) / 100) * originalTotalTax)).ToString();
 			}
 			else
 			{
@@ -400,7 +401,7 @@ namespace ZALDETIA.AdministrativeUI
                 group1TotalTax = 0;
                 group2TotalTax = 0;
 
-                if ((ClientTaxCodeGroups)this.cboCityGroup.SelectedItem == ClientTaxCodeGroups.Group2)
+                if ((ClientTaxCodeGroups)this.cboCityGroup.SelectedItem == ClientTaxCodeGroups.Tax2)
                 {
                     group2TotalTax = group2TotalTax + double.Parse(this.textBoxCityRate.Text);
                 }
@@ -409,7 +410,7 @@ namespace ZALDETIA.AdministrativeUI
                     group1TotalTax = group1TotalTax + double.Parse(this.textBoxCityRate.Text);
                 }
 
-                if ((ClientTaxCodeGroups)this.cboStateGroup.SelectedItem == ClientTaxCodeGroups.Group2)
+                if ((ClientTaxCodeGroups)this.cboStateGroup.SelectedItem == ClientTaxCodeGroups.Tax2)
                 {
                     group2TotalTax = group2TotalTax + double.Parse(this.textBoxStateRate.Text);
                 }
@@ -418,7 +419,7 @@ namespace ZALDETIA.AdministrativeUI
                     group1TotalTax = group1TotalTax + double.Parse(this.textBoxStateRate.Text);
                 }
 
-                if ((ClientTaxCodeGroups)this.cboCountyGroup.SelectedItem == ClientTaxCodeGroups.Group2)
+                if ((ClientTaxCodeGroups)this.cboCountyGroup.SelectedItem == ClientTaxCodeGroups.Tax2)
                 {
                     group2TotalTax = group2TotalTax + double.Parse(this.textBoxCountyRate.Text);
                 }
@@ -427,7 +428,7 @@ namespace ZALDETIA.AdministrativeUI
                     group1TotalTax = group1TotalTax + double.Parse(this.textBoxCountyRate.Text);
                 }
 
-                if ((ClientTaxCodeGroups)this.cboOtherGroup.SelectedItem == ClientTaxCodeGroups.Group2)
+                if ((ClientTaxCodeGroups)this.cboOtherGroup.SelectedItem == ClientTaxCodeGroups.Tax2)
                 {
                     group2TotalTax = group2TotalTax + double.Parse(this.textBoxOtherRate.Text);
                 }
@@ -444,7 +445,7 @@ namespace ZALDETIA.AdministrativeUI
 			// An empty rate box stores 0.
 			if(this.textBoxCityRate.Text.Trim().Length > 0)
             {
-                if ((ClientTaxCodeGroups)cboCityGroup.SelectedItem == ClientTaxCodeGroups.Group2 && chkTax2Mult.Checked)
+                if ((ClientTaxCodeGroups)cboCityGroup.SelectedItem == ClientTaxCodeGroups.Tax2 && chkTax2Mult.Checked)
                 {
                     // Each group two rate keeps its share of the entered group two total, scaled
                     // to the compounded total and turned back into a percent. An entered 10 that
@@ -462,7 +463,7 @@ namespace ZALDETIA.AdministrativeUI
 
 			if(this.textBoxStateRate.Text.Trim().Length > 0)
             {
-                if ((ClientTaxCodeGroups)cboStateGroup.SelectedItem == ClientTaxCodeGroups.Group2 && chkTax2Mult.Checked)
+                if ((ClientTaxCodeGroups)cboStateGroup.SelectedItem == ClientTaxCodeGroups.Tax2 && chkTax2Mult.Checked)
                 {
                     m_oClientTaxCode.StateRate = 100 * ((double.Parse(textBoxStateRate.Text) / group2TotalTax) * totalTax);
                 }
@@ -476,7 +477,7 @@ namespace ZALDETIA.AdministrativeUI
 
 			if(this.textBoxCountyRate.Text.Trim().Length > 0)
             {
-                if ((ClientTaxCodeGroups)cboCountyGroup.SelectedItem == ClientTaxCodeGroups.Group2 && chkTax2Mult.Checked)
+                if ((ClientTaxCodeGroups)cboCountyGroup.SelectedItem == ClientTaxCodeGroups.Tax2 && chkTax2Mult.Checked)
                 {
                     m_oClientTaxCode.CountyRate = 100 * ((double.Parse(this.textBoxCountyRate.Text) / group2TotalTax)) * totalTax;
                 }
@@ -490,7 +491,7 @@ namespace ZALDETIA.AdministrativeUI
 
 			if(this.textBoxOtherRate.Text.Trim().Length > 0)
             {
-                if ((ClientTaxCodeGroups)cboOtherGroup.SelectedItem == ClientTaxCodeGroups.Group2 && chkTax2Mult.Checked)
+                if ((ClientTaxCodeGroups)cboOtherGroup.SelectedItem == ClientTaxCodeGroups.Tax2 && chkTax2Mult.Checked)
                 {
                     m_oClientTaxCode.OtherRate = 100 * ((double.Parse(this.textBoxOtherRate.Text) / group2TotalTax)) * totalTax;
                 }

@@ -7,6 +7,7 @@ using System.Globalization;
 using System.Windows.Forms;
 using TormeVex;
 using ZALDETIA.ApplicationObject;
+using WeltaRia;
 
 namespace ZALDETIA.AdministrativeUI
 {

@@ -201,6 +201,14 @@ namespace ZALDETIA.ApplicationConfiguration
         /// <summary>The size of a signature box when a document is signed in tablet mode.</summary>
         public int TouchQuoteSignatureWidth { get; private set; }
         public int TouchQuoteSignatureHeight { get; private set; }
+        public string SystemNameStateName { get; private set; } = string.Empty;
+        public string SystemNameDealerMisc { get; private set; } = string.Empty;
+        public bool ShowSurTaxCharges { get; private set; }
+        public bool EnableTaxExemptForDropShip { get; private set; }
+        public bool ShowVendorsForClientTaxCodes { get; private set; }
+        /// <summary>The locales the translation editor offers (a TranslatorCulture setting each, a name or an LCID).</summary>
+        public System.Collections.Generic.List<string> TranslatorCultures { get; } = new System.Collections.Generic.List<string>();
+        public string TranslatorDefaultCulture { get; private set; } = string.Empty;
 
         private string m_sAdditionalUnitPromotionalText;
 
@@ -372,6 +380,13 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "ProgrammingPointAssembly": ProgrammingPointAssembly = sValue; break;
                 case "TouchQuoteSignatureWidth": if (bIsInt) TouchQuoteSignatureWidth = iValue; break;
                 case "TouchQuoteSignatureHeight": if (bIsInt) TouchQuoteSignatureHeight = iValue; break;
+                case "SystemNameStateName": SystemNameStateName = sValue; break;
+                case "SystemNameDealerMisc": SystemNameDealerMisc = sValue; break;
+                case "ShowSurTaxCharges": ShowSurTaxCharges = bValue; break;
+                case "EnableTaxExemptForDropShip": EnableTaxExemptForDropShip = bValue; break;
+                case "ShowVendorsForClientTaxCodes": ShowVendorsForClientTaxCodes = bValue; break;
+                case "TranslatorCulture": TranslatorCultures.Add(sValue.Trim()); break;
+                case "TranslatorDefaultCulture": TranslatorDefaultCulture = sValue.Trim(); break;
             }
         }
     }
