@@ -6,9 +6,7 @@ using System.Drawing;
 using System.Windows.Forms;
 
 using ZALDETIA.View;
-using ZALDETIA.Configuration;
 
-using ZALDETIA.SchedulerNET.BaseGridSchedulesModule;
 using TormeVex.Scheduling;
 
 using ZALDETIA.TrackingShared;

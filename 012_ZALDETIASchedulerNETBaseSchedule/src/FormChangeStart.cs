@@ -10,7 +10,6 @@ using TormeVex.Scheduling;
 using TormeVex;
 using ZALDETIA.TrackingShared;
 using ZALDETIA.View;
-using ZALDETIA.FENMEROViewGrid;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {

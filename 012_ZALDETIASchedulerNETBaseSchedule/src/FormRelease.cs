@@ -4,17 +4,10 @@ using System.Collections;
 using System.ComponentModel;
 using System.Windows.Forms;
 using TormeVex;
-using TormeVex.Helpers;
 using TormeVex.Scheduling;
 
-using SchedulerDataAccess;
-using SchedulerDataAccess.SecurityManagement;
 
-using ErrorHandler;
 using ZALDETIA.View;
-using ZALDETIA.View.Diagnostics.Logging;
-using ZALDETIA.View.Events.ApplicationEvents;
-using ZALDETIA.View.Schedules;
 
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised

@@ -15,19 +15,12 @@ using TormeVex.Purchasing;
 using TormeVex.Scheduling;
 using TormeVex.Security;
 using TormeVex;
-using ZALDETIA.Email;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.InventoryManager.CommonLibrary;
 using ZALDETIA.SchedulerNET.Preference;
-using ZALDETIA.SchedulerNET.Reporting.AR;
 using ZALDETIA.TrackingShared;
 using ZALDETIA.View;
-using ZALDETIA.Scheduling.Tracking.Interface;
 using TenTec.Windows.iGridLib;
-using ZALDETIA.SchedulerNET.Configuration;
-using ZALDETIA.SchedulerNET.DataAccess;
-using ZALDETIA.SchedulerNET.UI;
-using ZALDETIA.WorkOrderView;
 
 #endregion
 
@@ -1039,7 +1032,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised {
 			if (m_oConfig.ReleaseRelatedWOBySO == true) {
 				string cTempStr1 = "";
 				if (GetAssemblySequenceBySalesOrder(items, ref cTempStr1, ScheduleId, oAssemblyStatus)) {
-					if (CommonLibrary.ZALDETIABox.Show(
+					if (TormeVex.ZALDETIABox.Show(
 						"Do you want to release all related WorkOrder for this Sales Order # : " + cTempStr1 + " ?"
 						 , "Warning", MessageBoxButtons.YesNo) == DialogResult.Yes) {
 						items = allControl1.GetSelectedItems();

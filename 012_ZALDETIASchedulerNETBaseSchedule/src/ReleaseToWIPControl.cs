@@ -3,8 +3,6 @@ using System.Windows.Forms;
 using System.ComponentModel;
 using System.Collections;
 using ZALDETIA.View;
-using ZALDETIA.Map;
-using ZALDETIA.Tracking.Reporting;
 using TormeVex;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised

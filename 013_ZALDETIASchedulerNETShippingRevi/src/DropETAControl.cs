@@ -10,8 +10,6 @@ using System.Windows.Forms;
 using TormeVex;
 using TormeVex.Scheduling;
 using ZALDETIA.Errorhandler;
-using IDataAccess;
-using Scheduler.Configuration;
 
 #endregion
 

@@ -6,11 +6,7 @@ using System.Windows.Forms;
 using System.Data;
 using System.Text;
 using TenTec.Windows.iGridLib;
-using TormeVex.Common;
 using TormeVex.Scheduling;
-using ZALDETIA.CommonUI;
-using ZALDETIA.CommonUI.Common;
-using ZALDETIA.CommonUI.Scheduling;
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {

@@ -8,15 +8,6 @@ using ZALDETIA.ApplicationObject;
 using TormeVex;
 using TormeVex.Inventory;
 using TormeVex.Scheduling;
-using ZALDETIA.CommonUI;
-using ZALDETIA.DataAccess;
-using ZALDETIA.ErrorHandling;
-using ZALDETIA.GroupGrid;
-using ZALDETIA.ReportingAR;
-using ZALDETIA.ReportInterface;
-using ZALDETIA.Scheduler.Configuration;
-using ZALDETIA.Scheduler.DataAccess;
-using ZALDETIA.Scheduler.UI;
 using ZALDETIA.User;
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised

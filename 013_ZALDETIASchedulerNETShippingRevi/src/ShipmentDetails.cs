@@ -5,10 +5,8 @@ using System.Drawing;
 using System.Windows.Forms;
 
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.DataLayer;
 using TormeVex;
 using TormeVex.Scheduling;
-using TormeVex.Materials;
 using TormeVex.NameValue;
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised

@@ -5,7 +5,6 @@ using System.Windows.Forms;
 
 using TormeVex;
 using ZALDETIA.SchedulerNET;
-using IDataAccess;
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {

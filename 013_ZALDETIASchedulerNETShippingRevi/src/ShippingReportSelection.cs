@@ -9,10 +9,7 @@ using System.Xml;
 using TormeVex.Scheduling;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.View;
-using GroupGrid;
 using TormeVex;
-using ZALDETIA.DataAccess;
-using ZALDETIA.Scheduler.Configuration;
 using ZALDETIA.User;
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised

@@ -13,9 +13,7 @@ using TenTec.Windows.iGridLib;
 
 using TormeVex;
 using TormeVex.Scheduling;
-using ZALDETIA.CommonUI;
 using ZALDETIA.Errorhandler;
-using ZALDETIA.FENMERO.BLL;
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {

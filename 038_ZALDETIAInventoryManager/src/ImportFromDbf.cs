@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using System.Collections;
 using System.Threading;
 using System.Data;
-using Microsoft.Data.Odbc;
 using System.Data.SqlClient;
 
 

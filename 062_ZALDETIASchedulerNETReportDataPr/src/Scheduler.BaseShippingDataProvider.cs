@@ -7,7 +7,6 @@ using System.Xml;
 using ZALDETIA.SchedulerNET;
 using TormeVex;
 using TormeVex.Scheduling;
-using TormeVex.Flexline;
 
 namespace ZALDETIA.SchedulerNET.ReportDataProvider
 {

@@ -13,7 +13,6 @@ using System.Windows.Forms.Design;
 using ZALDETIA.SchedulerNET;
 using TormeVex;
 using TormeVex.Scheduling;
-using ZALDETIA.Configuration;
 using ZALDETIA.View;
 
 using DataDynamics.ActiveReports;

@@ -1,4 +1,3 @@
-using ZALDETIA.SchedulerNET.ClassLibrary;
 using ZALDETIA.SchedulerNET.ReportDataProvider;
 using System.Windows.Forms;
 using ZALDETIA.SchedulerNET.Shipping;

@@ -9,7 +9,6 @@ namespace ZALDETIA.SchedulerNET {
 
     using TormeVex;
     using TormeVex.Scheduling;
-    using ZALDETIA.CommonUI;
 
     using ZALDETIA.SchedulerNET.Properties;
 

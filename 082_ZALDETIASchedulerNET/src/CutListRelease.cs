@@ -203,7 +203,7 @@ namespace ZALDETIA.SchedulerNET
             this.lvCutLists.Name = "lvCutLists";
             this.lvCutLists.Size = new Size(608, 296);
             this.lvCutLists.TabIndex = 34;
-            this.lvCutLists.View = View.Details;
+            this.lvCutLists.View = System.Windows.Forms.View.Details;
             this.lvCutLists.ItemCheck += new ItemCheckEventHandler(this.lvCutLists_ItemCheck);
             // 
             // columnHeader5

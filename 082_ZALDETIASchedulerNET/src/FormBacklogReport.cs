@@ -14,7 +14,6 @@ namespace ZALDETIA.SchedulerNET
     using ZALDETIA.Errorhandler;
     using ZALDETIA.ApplicationObject;
     using TormeVex.TerminalServer;
-    using ZALDETIA.ReportViewer;
     using System.Xml;
     using System.Globalization;
     using System.Text;

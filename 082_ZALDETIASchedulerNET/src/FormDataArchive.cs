@@ -4,14 +4,12 @@ using System.Data;
 using System.Linq;
 using System.Windows.Forms;
 using ZALDETIA.Errorhandler;
-using ZALDETIA.DataAccess;
-using Scheduler.ClassLibrary.DataAccess;
 using TormeVex;
 using System.Data.SqlClient;
 using System.Threading;
-using Scheduler.Configuration;
 using System.Globalization;
 using System.Threading.Tasks;
+using Task = System.Threading.Tasks.Task;
 
 namespace ZALDETIA.SchedulerNET
 {

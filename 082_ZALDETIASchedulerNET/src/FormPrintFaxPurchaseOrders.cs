@@ -4,15 +4,11 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
-using System.Windows.Forms.Calendar;
 
 using ZALDETIA.ApplicationObject;
 using TormeVex.Inventory;
-using TormeVex.Misc;
 using TormeVex.Purchasing;
 using ZALDETIA.Errorhandler;
-using ZALDETIA.Interface;
-using ZALDETIA.ReportDataDefinition;
 using ZALDETIA.SchedulerNET.Properties;
 using TormeVex;
 

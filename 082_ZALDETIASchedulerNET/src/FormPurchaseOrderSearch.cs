@@ -10,7 +10,6 @@ using TormeVex.Purchasing;
 using TormeVex;
 using ZALDETIA.Controls;
 using ZALDETIA.Controls.PropControl;
-using CommonUI;
 using ZALDETIA.SchedulerNET.Properties;
 
 namespace ZALDETIA.SchedulerNET

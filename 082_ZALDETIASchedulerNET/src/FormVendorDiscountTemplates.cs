@@ -4,7 +4,6 @@ using System.Data;
 using System.Globalization;
 using System.Windows.Forms;
 using System.Drawing;
-using ZALDETIA.Scheduler.Interface;
 using TormeVex;
 using TormeVex.Purchasing;
 

@@ -4,8 +4,6 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
 using TormeVex;
-using ZALDETIA.Interface;
-using ZALDETIA.DataAccess;
 using ZALDETIA.User;
 using ZALDETIA.View;
 using System.Runtime.CompilerServices;

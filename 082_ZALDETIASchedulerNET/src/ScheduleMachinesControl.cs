@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using ZALDETIA.DataAccess;
 using TormeVex;
 using TormeVex.Scheduling;
 using ZALDETIA.View;

@@ -12,5 +12,8 @@ namespace ZALDETIA.SchedulerNET
         None
         ,BinNumber
         ,CartNumber
+        ,Continue = None
+        ,ResetBin = BinNumber
+        ,ResetCart = CartNumber
     }
 }

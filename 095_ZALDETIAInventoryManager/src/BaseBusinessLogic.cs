@@ -3,6 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Xml;
+using Vendor = TormeVex.Inventory.Vendor;
 using ZALDETIA.SchedulerNET;
 using TormeVex.Inventory;
 using TormeVex.Scheduling;

@@ -3,24 +3,10 @@ using System.Data.SqlClient;
 using System.IO;
 using System.Net.Mail;
 using System.Reflection;
-using ZALDETIA.UtilityLibrary;
-using ZALDETIA.Data;
-using ZALDETIA.DataBaseObject;
 using TormeVex.Purchasing;
-using TormeVex.InventoryAdjustment;
-using ZALDETIA.WorkStationObject;
-using ZALDETIA.RoutingObject;
-using ZALDETIA.JobObject;
 using ZALDETIA.TrackingShared;
 using ZALDETIA.InventoryManager;
-using ZALDETIA.InvManLib;
-using ZALDETIA.ItemObject;
 using TormeVex;
-using TormeVex.ReportEdit;
-using ZALDETIA.Session;
-using ZALDETIA.APIClientLib;
-using ZALDETIA.SchedulerNET.Utilities;
-using ZALDETIA.SecurityObject;
 
 namespace ZALDETIA.SchedulerNET
 {

@@ -1,6 +1,5 @@
 using ZALDETIA.ApplicationObject;
 using TormeVex.Purchasing;
-using ZALDETIA.InvManLib.Data.InventoryAdjustment;
 
 namespace ZALDETIA.SchedulerNET
 {

@@ -1,5 +1,6 @@
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.TrackingShared;
+using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET
 {

@@ -1,14 +1,6 @@
-using ZALDETIA.UtilityLibrary;
-using ZALDETIA.Data;
-using ZALDETIA.DataBaseObject;
 using TormeVex.Purchasing;
-using ZALDETIA.WorkStationObject;
-using ZALDETIA.RoutingObject;
-using ZALDETIA.JobObject;
 using ZALDETIA.TrackingShared;
 using ZALDETIA.InventoryManager;
-using TormeVex.InventoryAdjustment;
-using ZALDETIA.InvManLib.Data.InventoryAdjustment;
 
 namespace ZALDETIA.SchedulerNET
 {

@@ -1,6 +1,5 @@
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.View;
-using ZALDETIA.WorkOrderView;
 using System.Collections.Generic;
 
 namespace ZALDETIA.SchedulerNET

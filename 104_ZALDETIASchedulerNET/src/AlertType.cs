@@ -3,8 +3,6 @@ using System.Data.SqlClient;
 using System.Collections.Generic;
 
 using TormeVex;
-using TormeVex.BLL;
-using TormeVex.DataConnection;
 using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET

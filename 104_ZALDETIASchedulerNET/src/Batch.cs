@@ -4,9 +4,7 @@ using System.Xml;
 using System.Collections.Generic;
 
 using TormeVex;
-using TormeVex.BLL;
 using TormeVex.Scheduling;
-using TormeVex.DataConnection;
 
 namespace ZALDETIA.SchedulerNET
 {

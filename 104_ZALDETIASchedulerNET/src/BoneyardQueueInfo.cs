@@ -2,7 +2,6 @@ using System.Data.SqlClient;
 
 using TormeVex;
 using TormeVex.Scheduling;
-using TormeVex.DataConnection;
 
 namespace ZALDETIA.SchedulerNET
 {

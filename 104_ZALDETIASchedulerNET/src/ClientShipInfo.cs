@@ -2,8 +2,6 @@ using System;
 using System.Data.SqlClient;
 
 using TormeVex;
-using TormeVex.BLL;
-using TormeVex.DataConnection;
 using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET

@@ -1,7 +1,6 @@
 using System.Data.SqlClient;
 
 using TormeVex.Scheduling;
-using TormeVex.DataConnection;
 
 namespace ZALDETIA.SchedulerNET
 {

@@ -125,7 +125,7 @@ namespace ZALDETIA.SchedulerNET
 				{
 					//not cached yet: read the value from the header xml and keep it
 
-					functionResult = TormeVex.Financial.QuoteHeaderUtilities.GetQuoteHeaderFieldValueByXML(quoteID, temporaryData.DataSource.ToString(), backendName);
+					functionResult = QuoteHeaderUtilities.GetQuoteHeaderFieldValueByXML(quoteID, temporaryData.DataSource.ToString(), backendName);
 
 					var tempDataKey = new TemporaryDataKey(backendName, functionResult);
 					temporaryData.TemporaryDataKeyList.Add(tempDataKey);

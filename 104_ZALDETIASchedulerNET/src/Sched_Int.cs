@@ -174,6 +174,7 @@ namespace ZALDETIA.SchedulerNET
         ExpectedReleaseToManufacturingDate = 7,
         ShippingMethod = 8,
         InvoicedDate = 9,
+        SystemDate = 10,
     }
 
     public enum FilterWorkOrder
@@ -317,6 +318,9 @@ namespace ZALDETIA.SchedulerNET
         None = 0,
         Prompt = 1,
         Force = 2,
+        PromptForNone = None,
+        PromptUser = Prompt,
+        CompleteChildAssemblies = Force,
     }
 
     /// <summary>
@@ -391,6 +395,7 @@ namespace ZALDETIA.SchedulerNET
     /// </summary>
     public enum ScheduledBatchRecurrenceType
     {
+        None = 0,
         Date = 1,
         Daily = 2,
         Weekly = 3,

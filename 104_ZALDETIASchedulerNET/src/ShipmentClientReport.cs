@@ -1,8 +1,6 @@
 using System;
 
 using TormeVex;
-using TormeVex.BLL;
-using TormeVex.DataConnection;
 using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET

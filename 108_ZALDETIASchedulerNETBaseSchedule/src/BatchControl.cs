@@ -4,11 +4,8 @@ using System.Windows.Forms;
 using System.Data.SqlClient;
 using SortOrder = System.Windows.Forms.SortOrder;
 using System.Data;
-using ZALDETIA.iMachineIntegration;
-using ZALDETIA.Scheduler.ClassLibrary;
 using System.Drawing;
 using ZALDETIA.Errorhandler;
-using ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Properties;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {

@@ -10,7 +10,6 @@ using System.Text;
 using TormeVex;
 using TormeVex.Scheduling;
 using ZALDETIA.Controls.RenderControl;
-using ZALDETIA.Controls.RenderControl.DrawDXF;
 using ZALDETIA.Controls.RenderControl.Primes;
 
 namespace ZALDETIA.SchedulerNET

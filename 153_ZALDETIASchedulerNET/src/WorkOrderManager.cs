@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using TormeVex;
 using TormeVex.Scheduling;
 using ZALDETIA.View;
-using ZALDETIA.DataAccess;
 
 namespace ZALDETIA.SchedulerNET
 {

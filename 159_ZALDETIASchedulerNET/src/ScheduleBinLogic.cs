@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using TormeVex.Event;
 using TormeVex.Scheduling;
 using ZALDETIA.View;
 

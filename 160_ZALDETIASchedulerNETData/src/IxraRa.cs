@@ -3,7 +3,6 @@ using System.Net;
 using System.Data;
 using System.Data.SqlClient;
 using System.Windows.Forms;
-using ZALDETIA.SchedulerNET.Configuration;
 using TormeVex;
 
 namespace ZALDETIA.SchedulerNET.Data

@@ -8,7 +8,7 @@ namespace ZALDETIA.SchedulerNET
 {
     // This is the base class for BinLogic, contains necessary functions to build non-PMS bins, as well as a structure to start filling in PMS bins
 
-    public class BaseBinLogic : IBinLogic
+    public partial class BaseBinLogic : IBinLogic
     {
         #region Member Variables
 

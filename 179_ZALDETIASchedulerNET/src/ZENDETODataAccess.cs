@@ -6,9 +6,6 @@ using System.Data.SqlClient;
 using TormeVex;
 using TormeVex.Scheduling;
 using TormeVex.NameValue;
-using TormeVex.Controls;
-using TormeVex.DataAccess;
-using ZALDETIA.SchedulerNET.InventoryManager;
 
 namespace ZALDETIA.SchedulerNET
 {

@@ -10,7 +10,6 @@ using System.IO;
 
 using TormeVex;
 using TormeVex.Scheduling;
-using ZALDETIA.Lib;
 using ZALDETIA.SchedulerNET;
 
 namespace ZALDETIA.SchedulerNET

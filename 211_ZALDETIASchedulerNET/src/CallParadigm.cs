@@ -4,7 +4,6 @@ namespace ZALDETIA.SchedulerNET
 	using System.IO;
 	using TormeVex;
 	using ZALDETIA.IDataAccess;
-	using TormeVex.Exceptions;
 	using TormeVex.Brands;
 	using TormeVex.Scheduling;
 	using System.Xml;

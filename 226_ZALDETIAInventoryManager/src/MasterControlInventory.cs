@@ -16,9 +16,6 @@ namespace ZALDETIA.InventoryManager
 
 	using TormeVex;
 	using TormeVex.Inventory;
-	using WeltaRia.Common;
-	using WeltaRia.Common.Inventory;
-	using WeltaRiaControls;
 	using ZALDETIA.SchedulerNET;
 	using ZALDETIA.TransactionControl;
 	using ZALDETIA.User;

@@ -10,6 +10,7 @@ namespace ZALDETIA.InventoryManager
         PurchaseOrderForm,
         InventoryTransfer,
         Container,
-        SearchItemRequireLocation
+        SearchItemRequireLocation,
+        FormInventoryCount
 	}
 }

@@ -8,6 +8,7 @@ namespace ZALDETIA.InventoryManager
         New,
         Transfered,
         Received,
-        Cancelled
+        Cancelled,
+        Pending = New
     }
 }

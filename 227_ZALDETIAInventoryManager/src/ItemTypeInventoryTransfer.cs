@@ -8,6 +8,7 @@ namespace ZALDETIA.InventoryManager
         Part,  //0
         WorkOrder,  //1
         Assembly,  //2
-        Container  //3
+        Container,  //3
+        Workorder = WorkOrder
     }
 }

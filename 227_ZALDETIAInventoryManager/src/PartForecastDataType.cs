@@ -7,6 +7,8 @@ namespace ZALDETIA.InventoryManager
     {
         Consumed,
         Purchased,
-        InternalRequisition
+        InternalRequisition,
+        SalesOrder = Consumed,
+        PO = Purchased
     }
 }

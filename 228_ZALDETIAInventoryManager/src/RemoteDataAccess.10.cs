@@ -10,7 +10,6 @@ using System.Text;
 using TormeVex;
 
 using ZALDETIA.Errorhandler;
-using ZALDETIA.DataClass.TransferInfo;
 using TormeVex.Scheduling;
 using ZALDETIA.SchedulerNET;
 using System.Collections.Generic;

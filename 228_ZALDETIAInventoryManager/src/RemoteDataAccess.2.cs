@@ -1,11 +1,7 @@
 namespace ZALDETIA.InventoryManager
 {
     using ZALDETIA.Errorhandler;
-    using ZALDETIA.InventoryManager.Exception;
-    using ZALDETIA.InventoryManager.InvCostAD;
-    using ZALDETIA.InventoryManager.InventoryTransaction;
     using ZALDETIA.SchedulerNET;
-    using ZALDETIA.SchedulerNET.SchedulerAD;
     using System;
     using System.Collections;
     using System.Data;

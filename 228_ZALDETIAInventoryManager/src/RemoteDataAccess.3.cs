@@ -2,7 +2,7 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using System.Windows.Forms;
-using CommonLibrary;
+using TormeVex;
 using ZALDETIA.SchedulerNET;
 using ZALDETIA.Errorhandler;
 

@@ -3,8 +3,6 @@ using System.Data;
 using System.Data.SqlClient;
 using ZALDETIA.SchedulerNET;
 using WeltaRia.WebCommon;
-using WeltaRia.ErrorHandler;
-using WeltaRia.CommonLibrary;
 
 namespace ZALDETIA.InventoryManager
 {

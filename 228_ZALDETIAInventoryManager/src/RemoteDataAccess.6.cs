@@ -4,8 +4,6 @@ using System.Windows.Forms;
 using System.Xml.Serialization;
 using System.Data.SqlClient;
 
-using ZALDETIA.LanguageManager;
-using ZALDETIA.Utilities;
 using ZALDETIA.Errorhandler;
 using WeltaRia.WebCommon;
 using ZALDETIA.SchedulerNET;

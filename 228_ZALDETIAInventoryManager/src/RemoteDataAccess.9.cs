@@ -8,10 +8,7 @@ using Microsoft.Win32;
 using ZALDETIA.Errorhandler;
 using TormeVex;
 using ZALDETIA.SchedulerNET;
-using ZALDETIA.InventoryManager.Common;
 using TormeVex.Scheduling;
-using ZALDETIA.InventoryManager.ITransaction;
-using ZALDETIA.InventoryManager.InventoryTransaction;
 using System.Reflection;
 
 namespace ZALDETIA.InventoryManager

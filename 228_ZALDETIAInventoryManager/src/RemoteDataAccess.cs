@@ -2,14 +2,8 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using System.Collections;
-using Scheduler.ClassLibrary;
 using System.Runtime.Remoting;
-using ZALDETIA.Utilities;
 using System.Data.OleDb;
-using ZALDETIA.FENMERO;
-using ZALDETIA.TransactionClasses;
-using ZALDETIA.AppConfiguration;
-using ZALDETIA.AppVariables;
 
 namespace ZALDETIA.InventoryManager
 {

@@ -7,7 +7,6 @@ using TormeVex;
 using TormeVex.Inventory;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.InventoryManager;
-using ZALDETIA.InventoryManager.QueryObjects;
 
 namespace ZALDETIA.PurchasingControl
 {

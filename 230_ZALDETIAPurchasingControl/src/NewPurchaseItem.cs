@@ -4,9 +4,8 @@ using System.Collections;
 using System.ComponentModel;
 using System.Windows.Forms;
 
-using CommonLibrary;
+using TormeVex;
 using ZALDETIA.InventoryManager;
-using ZALDETIA.BaseControl;
 
 namespace ZALDETIA.PurchasingControl
 {

@@ -6,7 +6,6 @@ using System.Windows.Forms;
 using ZALDETIA.BaseControls;
 using TormeVex;
 using TormeVex.Inventory;
-using ZALDETIA.ErrorHandler;
 using ZALDETIA.InventoryManager;
 
 namespace ZALDETIA.PurchasingControl

@@ -1344,9 +1344,4 @@ namespace ZALDETIA.VendorControl
         }
     }
 
-    /// <summary>
-    /// dealerVendor is null if the dealer group was never shown. It is an empty definition when the
-    /// action is None.
-    /// </summary>
-    public delegate void SaveVendorHandler(object sender, TormeVex.Inventory.Vendor vendor, TormeVex.DealerVendor.DealerVendorDefinition dealerVendor, DealerVendorAction dealerVendorAction);
 }

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
+using Vendor = TormeVex.Inventory.Vendor;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.BaseControls;
 using TormeVex;

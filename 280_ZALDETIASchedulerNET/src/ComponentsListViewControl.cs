@@ -15,15 +15,9 @@ using System.Runtime.Remoting.Activation;
 
 using ZALDETIA.ApplicationObject;
 using TormeVex;
-using TormeVex.Net;
 using TormeVex.TerminalServer;
-using ZALDETIA.DataAccess;
-using ZALDETIA.ErrorHandler;
-using ZALDETIA.EventManager;
-using ZALDETIA.Module;
 using ZALDETIA.View;
 using TormeVex.Scheduling;
-using ZALDETIA.Windows.Forms;
 using ZALDETIA.SchedulerNET.Tracking;
 
 namespace ZALDETIA.SchedulerNET

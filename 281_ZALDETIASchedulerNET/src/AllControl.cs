@@ -7,7 +7,6 @@ using System.Windows.Forms;
 
 using ZALDETIA.InventoryManager;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.SchedulerNET.Forms;
 using TormeVex.Scheduling;
 using ZALDETIA.View;
 

@@ -5,9 +5,6 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.View;
-using ZALDETIA.DataTable;
-using ZALDETIA.DetailTable;
-using ZALDETIA.Scheduler;
 
 
 using ZALDETIA.InventoryManager;

@@ -17,7 +17,6 @@ using ZALDETIA.SchedulerNET.Preference;
 using ZALDETIA.SchedulerNET.BarCoding;
 using ZALDETIA.InventoryManager;
 
-using FENMERO;
 
 namespace ZALDETIA.SchedulerNET
 {

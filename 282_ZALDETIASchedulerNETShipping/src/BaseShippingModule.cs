@@ -1,16 +1,7 @@
 using System.Windows;
 using System.Data.SqlTypes;
-using ZALDETIA.Configuration;
-using ZALDETIA.DataAccess;
-using ZALDETIA.DataAccess.SqlServer;
-using ZALDETIA.ZALDETIAUser;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.ClassLibrary;
 using TormeVex;
-using TormeVex.Reporting;
-using ZALDETIA.UI;
-using ZALDETIA.Validation;
-using ZALDETIA.SchedulerNET.MachineView;
 using ZALDETIA.SchedulerNET.ReportDataProvider;
 
 namespace ZALDETIA.SchedulerNET.Shipping

@@ -6,7 +6,6 @@ using TormeVex;
 using TormeVex.Scheduling;
 using TormeVex.Purchasing;
 using ZALDETIA.View;
-using ZALDETIA.ReportDataStructure;
 using System.Data;
 using System.Xml;
 using System.IO;
@@ -101,7 +100,7 @@ namespace ZALDETIA.SchedulerNET
             bool badOrder = true;
 
             StringBuilder sb = new StringBuilder();
-			XmlWriter w = XmlWriter.Create(sb, CommonLibrary.XmlSettingHelper.GetSettings());
+			XmlWriter w = XmlWriter.Create(sb, TormeVex.XmlSettingHelper.GetSettings());
             w.WriteStartElement("PurchaseOrderXML");
             //Just putting in the Branch Info 
             w.WriteStartElement("Branch");
@@ -688,7 +687,7 @@ namespace ZALDETIA.SchedulerNET
         {
             // only the purchased parts that have been received are written
             StringBuilder sb = new StringBuilder();
-            XmlWriter w = XmlWriter.Create(sb, CommonLibrary.XmlSettingHelper.GetSettings());
+            XmlWriter w = XmlWriter.Create(sb, TormeVex.XmlSettingHelper.GetSettings());
             // This running cost total is never written to the output.
             double itemTotalCost = 0;
             int currentLineNumber = 0;

@@ -5,6 +5,7 @@ using System.Collections;
 using System.Drawing;
 using TormeVex;
 using ZALDETIA.InventoryManager;
+using Container = System.ComponentModel.Container;
 using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET

@@ -1,5 +1,4 @@
 using System.Windows.Forms;
-using InventoryManager.ClassLibrary;
 
 namespace ZALDETIA.SchedulerNET
 {

@@ -28,14 +28,18 @@ namespace ZALDETIA.SchedulerNET
 		Volume,
 		Weight,
 		[Description("Not Distributed")]
-		NotDistributed
+		NotDistributed,
+		Part
 	}
 
 	public enum LandedCostFilterType
 	{
 		Item,
 		Range,
-		PurchasedPartsGroup
+		PurchasedPartsGroup,
+		AllItemsTrue,
+		ItemFilter = Item,
+		ItemPriceRangeFilter = Range
 	}
 
 	public enum LandedCostItemFilterType
@@ -65,6 +69,7 @@ namespace ZALDETIA.SchedulerNET
 		Quantity,
 		Volume,
 		Weight,
-		None
+		None,
+		Part
 	}
 }

@@ -338,7 +338,7 @@ namespace ZALDETIA.SchedulerNET
                 }
 
                 // Instantiate a new application object for working with inventory
-                ApplicationObject oInventoryAO = new ApplicationObject();
+                ZALDETIA.InventoryManager.ApplicationObject oInventoryAO = new ZALDETIA.InventoryManager.ApplicationObject();
                 oInventoryAO.Initialize(m_oDA.SchedulerConfiguration);
 
                 //now insert parts
@@ -539,12 +539,12 @@ namespace ZALDETIA.SchedulerNET
                                         // adds 60 to OrderedQuantity.
                                         inventoryItem.OrderedQuantity += (part.Quantity * part.ConversionFactor);
 
-                                        foreach (ItemLocation oItemLocation in (ArrayList)inventoryItem.ItemLocations)
+                                        foreach (ItemLocation oItemLocation in inventoryItem.ItemLocations)
                                         {
                                             // Only the location whose BranchID equals the PO's
                                             // shipping address is adjusted; if none matches, only
                                             // the item totals change.
-                                            if (oItemLocation.BranchID == ShippingAddressID)
+                                            if (oItemLocation.BranchID.ToString() == ShippingAddressID)
                                             {
                                                 oItemLocation.QuantityOnOrdered += (part.Quantity * part.ConversionFactor);
                                             }
@@ -578,9 +578,9 @@ namespace ZALDETIA.SchedulerNET
                                         // subtracting what was received.
                                         inventoryItem.OrderedQuantity += PurchaseLib.CalculateOrderedQuantity(part.Quantity, part.QuantityReceived, part.PreviousQuantityReceived, status, tempStatus, part.ConversionFactor, part.Status);
 
-                                        foreach (ItemLocation oItemLocation in (ArrayList)inventoryItem.ItemLocations)
+                                        foreach (ItemLocation oItemLocation in inventoryItem.ItemLocations)
                                         {
-                                            if (oItemLocation.BranchID == ShippingAddressID)
+                                            if (oItemLocation.BranchID.ToString() == ShippingAddressID)
                                             {
                                                 oItemLocation.AvailableQuantity += (part.QuantityReceived * part.ConversionFactor);
                                                 oItemLocation.QuantityOnHand += (part.QuantityReceived * part.ConversionFactor);
@@ -603,9 +603,9 @@ namespace ZALDETIA.SchedulerNET
                                         //reset inventory item values, which should have been online during this process anyway
                                         //pevious status will be closed
                                         inventoryItem.OrderedQuantity -= part.Quantity * part.ConversionFactor;
-                                        foreach (ItemLocation oItemLocation in (ArrayList)inventoryItem.ItemLocations)
+                                        foreach (ItemLocation oItemLocation in inventoryItem.ItemLocations)
                                         {
-                                            if (oItemLocation.BranchID == ShippingAddressID)
+                                            if (oItemLocation.BranchID.ToString() == ShippingAddressID)
                                             {
                                                 oItemLocation.QuantityOnOrdered -= (part.Quantity * part.ConversionFactor);
                                             }
@@ -629,9 +629,9 @@ namespace ZALDETIA.SchedulerNET
                                         if (part.Status == PurchasedPartStatusEnum.Ordered)
                                         {
                                             inventoryItem.OrderedQuantity -= (part.Quantity * part.ConversionFactor);
-                                            foreach (ItemLocation oItemLocation in (ArrayList)inventoryItem.ItemLocations)
+                                            foreach (ItemLocation oItemLocation in inventoryItem.ItemLocations)
                                             {
-                                                if (oItemLocation.BranchID == ShippingAddressID)
+                                                if (oItemLocation.BranchID.ToString() == ShippingAddressID)
                                                 {
                                                     oItemLocation.QuantityOnOrdered -= (part.Quantity * part.ConversionFactor);
                                                 }
@@ -640,9 +640,9 @@ namespace ZALDETIA.SchedulerNET
                                         else if (part.Status == PurchasedPartStatusEnum.Accepted || part.Status == PurchasedPartStatusEnum.Closed)
                                         {
                                             inventoryItem.OrderedQuantity += PurchaseLib.CalculateOrderedQuantity(part.Quantity, 0, part.PreviousQuantityReceived, status, tempStatus, part.ConversionFactor, part.Status);
-                                            foreach (ItemLocation oItemLocation in (ArrayList)inventoryItem.ItemLocations)
+                                            foreach (ItemLocation oItemLocation in inventoryItem.ItemLocations)
                                             {
-                                                if (oItemLocation.BranchID == ShippingAddressID)
+                                                if (oItemLocation.BranchID.ToString() == ShippingAddressID)
                                                 {
                                                     oItemLocation.QuantityOnOrdered += PurchaseLib.CalculateOrderedQuantity(part.Quantity, 0, part.PreviousQuantityReceived, status, tempStatus, part.ConversionFactor, part.Status);
                                                 }

@@ -11,8 +11,6 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.Errorhandler;
 using TormeVex;
 using TormeVex.Scheduling;
-using ZALDETIA.DataAccess;
-using ZALDETIA.DataAccess.ERP;
 using ZALDETIA.SchedulerNET;
 using ZALDETIA.InventoryManager;
 

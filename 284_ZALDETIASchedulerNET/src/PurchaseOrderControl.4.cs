@@ -11,15 +11,9 @@ using Infragistics.Win.UltraWinGrid;
 
 using ZALDETIA.Reporting;
 using ZALDETIA.Errorhandler;
-using ZALDETIA.Threading;
 using TormeVex;
-using ZALDETIA.WarehouseClassLibrary;
-using ZALDETIA.ForecastLibrary;
 using ZALDETIA.InventoryManager;
-using ZALDETIA.InventoryManager.InventoryMasterFile;
-using ZALDETIA.IntegrationService;
 using TormeVex.Scheduling;
-using ZALDETIA.KeyManager;
 
 namespace ZALDETIA.SchedulerNET
 {

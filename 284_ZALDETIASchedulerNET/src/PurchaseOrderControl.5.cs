@@ -16,8 +16,6 @@ using TormeVex;
 using ZALDETIA.InventoryManager;
 using TormeVex.Inventory;
 using TormeVex.Scheduling;
-using ZALDETIA.WorkOrderView;
-using ZALDETIA.Interfaces;
 
 
 namespace ZALDETIA.SchedulerNET

@@ -12,9 +12,7 @@ using System.Windows.Forms;
 
 using TormeVex;
 using TormeVex.Scheduling;
-using TormeVex.Scheduling.HighVolume;
 using ZALDETIA.Controls.RenderControl;
-using ZALDETIA.Controls.RenderControl.DrawDXF;
 using ZALDETIA.Controls.RenderControl.Primes;
 using ZALDETIA.View;
 

@@ -5,7 +5,6 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using Microsoft.Win32;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.IxraraControlLibrary;
 using TormeVex.Scheduling;
 using TormeVex;
 using ZALDETIA.InventoryManager;

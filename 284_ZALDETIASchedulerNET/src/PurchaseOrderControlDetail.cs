@@ -7,9 +7,6 @@ using System.Windows.Forms;
 
 using ZALDETIA.ApplicationObject;
 using TormeVex.Scheduling;
-using ZALDETIA.Purchasing.Logic;
-using ZALDETIA.Purchasing.Reporting;
-using SchedulerNET.Reporting;
 using ZALDETIA.SchedulerNET;
 
 namespace ZALDETIA.SchedulerNET

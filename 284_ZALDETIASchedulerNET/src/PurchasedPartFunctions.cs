@@ -3,7 +3,6 @@ using System.Data;
 using System.Collections;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using TormeVex.Misc;
 using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET

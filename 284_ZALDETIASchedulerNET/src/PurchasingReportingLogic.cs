@@ -6,7 +6,6 @@ using System.Windows.Forms;
 using System.Drawing.Printing;
 
 using TormeVex;
-using ZALDETIA.DataLibrary;
 
 namespace ZALDETIA.SchedulerNET
 {

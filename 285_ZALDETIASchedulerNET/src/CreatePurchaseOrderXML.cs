@@ -8,10 +8,6 @@ using TormeVex;
 using TormeVex.Purchasing;
 using System.Xml;
 using TormeVex.Scheduling;
-using TormeVex.Utilities;
-using TormeVex.DataAccess;
-using ZALDETIA.ApplicationObject.Purchasing;
-using ZALDETIA.View.Utility;
 using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET

@@ -9,7 +9,6 @@ namespace ZALDETIA.SchedulerNET
 
     using ZALDETIA.ApplicationObject;
     using TormeVex.Purchasing;
-    using ZALDETIA.SchedulerNET.Resources;
 
     /// <summary>
     /// Discount Control class

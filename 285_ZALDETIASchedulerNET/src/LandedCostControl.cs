@@ -11,10 +11,7 @@ using System.Linq;
 using ZALDETIA.ApplicationObject;
 using TormeVex;
 using TormeVex.Purchasing;
-using ZALDETIA.Facades;
 using ZALDETIA.SchedulerNET;
-using ZALDETIA.ClassLibrary;
-using ZALDETIA.SchedulerNET.Resources;
 
 namespace ZALDETIA.SchedulerNET
 {

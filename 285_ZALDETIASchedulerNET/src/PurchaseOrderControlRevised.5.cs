@@ -2,14 +2,11 @@ namespace ZALDETIA.SchedulerNET
 {
     using TormeVex;
     using TormeVex.Inventory;
-    using TormeVex.Manufacturing;
-    using TormeVex.Pricing;
     using TormeVex.Purchasing;
     using TormeVex.Scheduling;
     using ZALDETIA.Errorhandler;
     using ZALDETIA.InventoryManager;
     using ZALDETIA.SchedulerNET.Data;
-    using ZALDETIA.Windowing;
     using System;
     using System.Collections.Generic;
     using System.Data;

@@ -12,16 +12,9 @@ using ZALDETIA.ApplicationObject;
 using TormeVex;
 using TormeVex.Purchasing;
 using TormeVex.Scheduling;
-using ZALDETIA.CommonUI;
-using ZALDETIA.DataAccess;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.InventoryManager;
-using ZALDETIA.InventoryManager.Classes;
-using ZALDETIA.InventoryManager.ClassLibrary;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.SchedulerNET.Configuration;
-using ZALDETIA.SchedulerNET.Resources;
-using ZALDETIA.WorkOrderView;
 
 namespace ZALDETIA.SchedulerNET
 {

@@ -4,15 +4,9 @@ using System.Windows.Forms;
 
 using TormeVex.Purchasing;
 using TormeVex.Scheduling;
-using ZALDETIA.CommonUI;
-using ZALDETIA.CommonUI.Purchasing;
-using ZALDETIA.DataAccess;
-using ZALDETIA.ErrorHandler;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.InventoryManager;
 using ZALDETIA.SchedulerNET.Properties;
-using ZALDETIA.SchedulerNET.Purchasing;
-using ZALDETIA.SchedulerNET.Templates.Pdf.Purchasing;
 
 namespace ZALDETIA.SchedulerNET
 {

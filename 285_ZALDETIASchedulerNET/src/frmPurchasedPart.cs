@@ -5,10 +5,8 @@ using System.Drawing;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using TormeVex;
-using TormeVex.Enumerations;
 using TormeVex.Purchasing;
 using TormeVex.Scheduling;
-using TormeVex.Validation;
 using ZALDETIA.InventoryManager;
 using ZALDETIA.SchedulerNET.Properties;
 

@@ -11,10 +11,6 @@ using TormeVex.Scheduling;
 using ZALDETIA.View;
 using ZALDETIA.ActiveReports;
 using ZALDETIA.Errorhandler;
-using ZALDETIA.SchedulerNET.ActiveReportData;
-using ZALDETIA.SchedulerNET.Property;
-using ZALDETIA.SchedulerNET.Reporting;
-using TormeVex.Managers;
 
 
 namespace ZALDETIA.SchedulerNET

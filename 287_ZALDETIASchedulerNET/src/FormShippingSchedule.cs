@@ -7,10 +7,7 @@ using System.Collections;
 using System.Collections.Generic;
 using ZALDETIA.ApplicationObject;
 using TormeVex;
-using ZALDETIA.CommonUILibrary;
-using ZALDETIA.Security;
 using ZALDETIA.View;
-using ZALDETIA.Module;
 using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET
@@ -26,7 +23,7 @@ namespace ZALDETIA.SchedulerNET
         
         private ZALDETIA.ApplicationObject.clsApplicationObject m_clsAppObject = null;
         
-        private CommonLibrary.Scheduling.FilterList m_Filters = new CommonLibrary.Scheduling.FilterList(); 
+        private TormeVex.Scheduling.FilterList m_Filters = new TormeVex.Scheduling.FilterList(); 
 
 
         bool m_bViewWO = false;
@@ -1039,17 +1036,17 @@ namespace ZALDETIA.SchedulerNET
                 // Set Filter options.
                 m_Filters.Clear();
 
-                CommonLibrary.Scheduling.Filter oFilter = null;
+                TormeVex.Scheduling.Filter oFilter = null;
 
                 // Sales Order Number Filter
                 if (ckxSONumber.Checked)
                 {
-                    oFilter = new CommonLibrary.Scheduling.Filter();
+                    oFilter = new TormeVex.Scheduling.Filter();
                     string[] sValue = new string[2];
                     // Both sales order bounds are passed as typed, and either may be empty.
                     sValue[0] = txtSONumber1.Text;
                     sValue[1] = txtSONumber2.Text;
-                    oFilter.Type = CommonLibrary.Scheduling.FilterType.oSONumber;
+                    oFilter.Type = TormeVex.Scheduling.FilterType.oSONumber;
                     oFilter.Value = sValue;
                     m_Filters.Add(oFilter);
                 }
@@ -1080,8 +1077,8 @@ namespace ZALDETIA.SchedulerNET
                         
                     }
 
-                    oFilter = new CommonLibrary.Scheduling.Filter();
-                    oFilter.Type = CommonLibrary.Scheduling.FilterType.oShipmentNumber;
+                    oFilter = new TormeVex.Scheduling.Filter();
+                    oFilter.Type = TormeVex.Scheduling.FilterType.oShipmentNumber;
                     // The trimmed number is written back so the box shows the exact value
                     // searched.
                     txtShipmentNumber.Text = txtShipmentNumber.Text.Trim();
@@ -1092,8 +1089,8 @@ namespace ZALDETIA.SchedulerNET
                 // Ship Date
                 if (ckxShipDate.Checked)
                 {
-                    oFilter = new CommonLibrary.Scheduling.Filter();
-                    oFilter.Type = CommonLibrary.Scheduling.FilterType.oScheduledDatesSalesOrderSchedule;
+                    oFilter = new TormeVex.Scheduling.Filter();
+                    oFilter.Type = TormeVex.Scheduling.FilterType.oScheduledDatesSalesOrderSchedule;
                     DateTime[] dValue = new DateTime[2];
                     // Picker values are passed as they are, including their time of day. Both ends
                     // are passed even if the first is later than the second.
@@ -1106,8 +1103,8 @@ namespace ZALDETIA.SchedulerNET
                 //Customer Number
                 if (ckxCustomerNumber.Checked)
                 {
-                    oFilter = new CommonLibrary.Scheduling.Filter();
-                    oFilter.Type = CommonLibrary.Scheduling.FilterType.oCustomer;
+                    oFilter = new TormeVex.Scheduling.Filter();
+                    oFilter.Type = TormeVex.Scheduling.FilterType.oCustomer;
                     oFilter.Value = txtCustomerNumber.Text;
                     m_Filters.Add(oFilter);
                 }
@@ -1145,7 +1142,7 @@ namespace ZALDETIA.SchedulerNET
             {
                 
 
-                if (CommonLibrary.ZALDETIABox.Show("Retrieving data without providing search parameters may take some time. Would you like to continue?"
+                if (TormeVex.ZALDETIABox.Show("Retrieving data without providing search parameters may take some time. Would you like to continue?"
                     , "Search Validation", MessageBoxButtons.OKCancel) == DialogResult.Cancel)
                 {
                     return;

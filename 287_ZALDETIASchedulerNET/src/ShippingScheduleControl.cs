@@ -11,7 +11,6 @@ using ZALDETIA.ApplicationObject;
 using TormeVex;
 using ZALDETIA.Controls.VirtualListView;
 using ZALDETIA.View;
-using ZALDETIA.UI;
 
 namespace ZALDETIA.SchedulerNET
 {

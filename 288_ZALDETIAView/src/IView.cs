@@ -3,7 +3,6 @@ using System.Xml;
 using System.Collections;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using TormeVex.Data;
 using TormeVex.Scheduling;
 using TormeVex;
 

@@ -1,4 +1,3 @@
-using TormeVex.Data;
 
 namespace ZALDETIA.View
 {

@@ -15,11 +15,11 @@ namespace ZALDETIA.View
         /// both strings, as are the backend field and database column, so swapped arguments still
         /// compile. Check the order when adding a column.
         /// </summary>
-        public static ViewField FillField(string Name, string BackendName, string DBColumnName, int ColumnWidth, ViewFieldType FieldType, ViewFieldDBTable DBTable, Type ColumnType)
+        public static ViewField FillField(string displayName, string displayFieldName, string dbFieldName, int width, ViewFieldType level, ViewFieldDBTable dbTable, Type dataType)
         {
             // Each call builds a new ViewField. A caller that changes the returned column does not
             // affect any other column from the same method.
-            return new ViewField() { Name = Name, BackendName = BackendName, ColumnWidth = ColumnWidth, FieldType = FieldType, DBTable = DBTable, DBColumnName = DBColumnName, ColumnType = ColumnType };
+            return new ViewField() { Name = displayName, BackendName = displayFieldName, ColumnWidth = width, FieldType = level, DBTable = dbTable, DBColumnName = dbFieldName, ColumnType = dataType };
         }
     }
 

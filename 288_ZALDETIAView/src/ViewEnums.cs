@@ -409,6 +409,8 @@ namespace ZALDETIA.View
         InternalRequisition = 6,
         Shipping = 7,
         Capacity = 8,
+        Others = 9,
+        None = -1,
     }
 
     /// <summary>

@@ -4,7 +4,6 @@ using System.Data.SqlClient;
 using System.Drawing.Design;
 using System.Linq;
 using System.Windows.Forms;
-using ZALDETIA.ClassLibrary.Scheduler;
 
 namespace ZALDETIA.View
 {

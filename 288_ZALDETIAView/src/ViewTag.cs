@@ -3,7 +3,6 @@ using System;
 using System.Text;
 using System.Xml;
 using System.Globalization;
-using TormeVex.Data;
 
 namespace ZALDETIA.View
 {

@@ -1,7 +1,6 @@
 using System;
 using System.Data;
 using System.Collections.Generic;
-using ZALDETIA.DataLayer;
 using System.Collections;
 using System.Data.SqlClient;
 using System.Xml;

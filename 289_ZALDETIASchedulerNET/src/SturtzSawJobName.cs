@@ -145,8 +145,8 @@ namespace ZALDETIA.SchedulerNET
 		/// data neccesary to build the machine integration
 		/// output file.
 		/// </summary>
-		protected ZALDETIA.DataLayer.BaseDataAccess m_oDA;
-		public ZALDETIA.DataLayer.BaseDataAccess DataAccess
+		protected BaseDataAccess m_oDA;
+		public BaseDataAccess DataAccess
 		{
 			set
 			{m_oDA = value;}

@@ -5,7 +5,6 @@ using System.IO;
 using System.Data;
 using System.Data.SqlClient;
 using System.Windows.Forms;
-using ZALDETIA.DataLayer;
 #endregion
 
 namespace ZALDETIA.SchedulerNET

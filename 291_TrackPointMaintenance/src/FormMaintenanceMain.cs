@@ -12,7 +12,6 @@ using ZALDETIA.SchedulerNET;
 using ZALDETIA.User;
 using ZALDETIA.ApplicationConfiguration;
 using TormeVex.TerminalServer;
-using WeltaRiaEditor.Parts;
 
 namespace TrackPointMaintenance
 {

@@ -5,8 +5,6 @@ using System.Data;
 using System.Drawing;
 using System.Windows.Forms;
 using TormeVex;
-using InventoryManager.ClassLibrary;
-using CommonUI;
 
 namespace TrackPointMaintenance
 {

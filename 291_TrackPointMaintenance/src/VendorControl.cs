@@ -3,8 +3,6 @@ using System.Data;
 using System.Drawing;
 using System.Windows.Forms;
 using TormeVex.Purchasing;
-using TrackPointMaintenance.Properties;
-using InventoryManager.ClassLibrary;
 
 namespace TrackPointMaintenance
 {

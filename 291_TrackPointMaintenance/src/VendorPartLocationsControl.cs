@@ -1,6 +1,5 @@
 using TormeVex;
 using TormeVex.Purchasing;
-using ErrorHandler.CustomExceptions;
 using System;
 using System.ComponentModel;
 using System.Data;

@@ -805,7 +805,7 @@ namespace ZALDETIA.WinControls
 				msg = msg + holidayCount.ToString() + " holiday(s) applied.\n";
 				msg = msg + floatingHolidayCount.ToString() + " floating holiday(s) applied.";
 
-				CommonLibrary.ZALDETIABox.Show(msg, "Information");
+				TormeVex.ZALDETIABox.Show(msg, "Information");
 
 				// Rebuilds the tree, keeping the branch selection, and moves the calendar back to
 				// today.

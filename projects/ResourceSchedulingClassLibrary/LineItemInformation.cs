@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using TormeVex;
+using TormeVex.Scheduling;
 using TormeVex.Quotation;
 
 namespace ResourceSchedulingClassLibrary

@@ -167,6 +167,15 @@ namespace TormeVex.Security
             return config.OuterXml;
         }
 
+        /// <summary>The encrypted file with the plain (IP) file's settings merged over it, when that file exists.</summary>
+        public string DecryptAndUpdateIP(string filesource, string ipfilesource)
+        {
+            System.Collections.Generic.List<FileInfo> ipFiles = new System.Collections.Generic.List<FileInfo>();
+            if (!string.IsNullOrEmpty(ipfilesource) && File.Exists(ipfilesource))
+                ipFiles.Add(new FileInfo(ipfilesource));
+            return DecryptAndUpdateIP(new System.Collections.Generic.List<FileInfo> { new FileInfo(filesource) }, ipFiles);
+        }
+
         private static void ReadSettings(string xml, System.Collections.Generic.Dictionary<string, string> settings, System.Collections.Generic.Dictionary<string, string> globalSettings)
         {
             using (System.Xml.XmlTextReader reader = new System.Xml.XmlTextReader(new StringReader(xml)))

@@ -36,6 +36,12 @@ namespace TormeVex
             return Text == null ? string.Empty : Text.Replace("'", "''");
         }
 
+        /// <summary>The text with its single quotes taken out, for a value put into SQL unquoted.</summary>
+        public static string MakeSQLStatementSafeNoQuotes(string Text)
+        {
+            return Text == null ? string.Empty : Text.Replace("'", string.Empty);
+        }
+
         /// <summary>Whether the search text holds a wildcard (* or %), so it needs LIKE rather than =.</summary>
         public static bool NeedsLikeClause(string SearchText)
         {

@@ -12,6 +12,11 @@ namespace TormeVex
             this.Compress = Compress;
         }
 
+        /// <summary>Marks whether the property goes into the serialization, uncompressed.</summary>
+        public SerializationAttribute(bool Serialize) : this(Serialize, false)
+        {
+        }
+
         public bool Serialize { get; private set; }
 
         public bool Compress { get; private set; }

@@ -31,6 +31,31 @@ namespace ZALDETIA.ActiveReports
             m_oReport.DataSource = new XMLDataSource { FileURL = Path, RecordsetPattern = RecordSetPattern };
         }
 
+        /// <summary>A report with no layout yet; LoadLayoutFromXML gives it one.</summary>
+        public ActiveReportWrapper(ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences)
+        {
+            this.LayoutType = LayoutType;
+            this.ScriptReferences = ScriptReferences;
+            PageSettings = new ActiveReportPageSettings(LayoutType);
+        }
+
+        /// <summary>Loads the layout; its root's PaperWidth and PaperHeight attributes (hundredths of an inch) size the page.</summary>
+        public void LoadLayoutFromXML(string XMLDefinition)
+        {
+            XmlDocument layout = new XmlDocument { XmlResolver = null };
+            layout.LoadXml(XMLDefinition);
+            using (XmlReader reader = new XmlNodeReader(layout))
+                m_oReport.LoadLayout(reader);
+            int size;
+            if (int.TryParse(layout.DocumentElement.GetAttribute("PaperWidth"), out size))
+                PageSettings.PaperWidth = size;
+            if (int.TryParse(layout.DocumentElement.GetAttribute("PaperHeight"), out size))
+                PageSettings.PaperHeight = size;
+        }
+
+        /// <summary>The page size of the report.</summary>
+        public ActiveReportPageSettings PageSettings { get; private set; } = new ActiveReportPageSettings(ActiveReportLayoutType.ActiveReportsTwo);
+
         public ActiveReportLayoutType LayoutType { get; private set; }
         public List<ScriptReference> ScriptReferences { get; private set; }
 

@@ -2,16 +2,13 @@ using System;
 using System.Data;
 using System.Drawing;
 using System.Windows.Forms;
-using ZALDETIA.Configuration;
 using System.Collections.Generic;
 using System.Runtime.InteropServices;
 using System.Text.RegularExpressions;
 
 using ZALDETIA.ApplicationObject;
 using System.Data.SqlClient;
-using ZALDETIA.SchedulerNET.UI.DX;
 using ZALDETIA.InventoryManager;
-using ZALDETIA.SchedulerNET.DataAccess;
 using TormeVex;
 namespace ZALDETIA.SchedulerNET.BarCoding
 {

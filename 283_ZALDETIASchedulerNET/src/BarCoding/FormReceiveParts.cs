@@ -3,11 +3,8 @@ using System.Runtime.InteropServices;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
-using ZALDETIA.CommonControlsNET;
 using TormeVex.Scheduling;
 using TormeVex;
-using ZALDETIA.CommonUI;
-using ZALDETIA.Production;
 using ZALDETIA.SchedulerNET.Properties;
 
 

@@ -2,9 +2,7 @@ using System;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
-using ZALDETIA.CommonControlsNET;
 using TormeVex;
-using ZALDETIA.Production;
 using ZALDETIA.SchedulerNET.Properties;
 
 namespace ZALDETIA.SchedulerNET.BarCoding

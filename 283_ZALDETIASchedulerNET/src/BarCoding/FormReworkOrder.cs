@@ -5,14 +5,12 @@ using System.Drawing;
 using System.IO;
 using System.Text;
 using System.Windows.Forms;
-using ZALDETIA;
 using ZALDETIA.ApplicationObject;
 using TormeVex;
 using TormeVex.Scheduling;
 using ZALDETIA.InventoryManager;
 using ZALDETIA.SchedulerNET.Properties;
 using ZALDETIA.TrackingShared;
-using Scheduler.UI;
 
 namespace ZALDETIA.SchedulerNET.BarCoding
 {

@@ -8,7 +8,6 @@ using System.Text;
 using System.IO;
 
 using ZALDETIA.ApplicationObject;
-using TormeVex.CalnoVioProgrammingPoints;
 using TormeVex.Scheduling;
 using ZALDETIA.View;
 using ZALDETIA.SchedulerNET.Properties;

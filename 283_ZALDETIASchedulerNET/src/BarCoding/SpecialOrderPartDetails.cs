@@ -2,7 +2,6 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
-using ZALDETIA.DataAccess.DataObject;
 using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET.BarCoding

@@ -9,12 +9,7 @@ using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using TormeVex;
 using TormeVex.Scheduling;
-using TormeVex.Fields;
-using TormeVex.Tracking;
-using ZALDETIA.DataAccess;
-using ZALDETIA.SchedulerNET.UIHelper;
 using ZALDETIA.SchedulerNET.Properties;
-using ZALDETIA.Human;
 
 
 namespace ZALDETIA.SchedulerNET.BarCoding

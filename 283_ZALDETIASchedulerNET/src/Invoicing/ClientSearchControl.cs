@@ -3,10 +3,6 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using System.Data;
 using ZALDETIA.Errorhandler;
-using ZALDETIA.Data;
-using ZALDETIA.Configuration;
-using ZALDETIA.Data.Cache;
-using ZALDETIA.UI;
 using TormeVex;
 
 namespace ZALDETIA.SchedulerNET.Invoicing

@@ -5,7 +5,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using TormeVex;
 using TormeVex.Invoicing;
-using ZALDETIA.CommonUI;
 using ZALDETIA.ApplicationConfiguration;
 
 namespace ZALDETIA.SchedulerNET.Invoicing{

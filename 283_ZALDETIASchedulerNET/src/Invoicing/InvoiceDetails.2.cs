@@ -5,16 +5,10 @@ using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 
-using ZALDETIA.SecurityRoles;
 using TormeVex;
 using TormeVex.Scheduling;
 using TormeVex.Invoicing;
 using TormeVex.Quotation;
-using TormeVex.ApplicationObject;
-using clsDataAccess = ZALDETIA.SchedulerNET.DataAccess.clsDataAccess;
-using TormeVex.UI.PrintingDrivers;
-using BaseDataAccess = ZALDETIA.SchedulerNET.DataAccess.BaseDataAccess;
-using SchedulerUtilityFunctions = ZALDETIA.SchedulerNET.DataAccess.Utilites.SchedulerUtilityFunctions;
 using ApplicationObject = ZALDETIA.ApplicationObject.clsApplicationObject;
 
 namespace ZALDETIA.SchedulerNET.Invoicing

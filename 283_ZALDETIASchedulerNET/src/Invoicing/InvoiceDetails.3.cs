@@ -5,24 +5,11 @@ using System.ComponentModel;
 using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
-using AS400Handler;
 using TormeVex;
-using TormeVex.DataAccess.InventoryManager.COM;
-using TormeVex.DataEntities.InventoryManager.COM;
 using TormeVex.Invoicing;
-using TormeVex.Invoicing.GalmeNexInvoicing;
-using TormeVex.ItemMasterControl;
 using TormeVex.TerminalServer;
-using WeltaRia.Common.ApplicationObjects;
-using WeltaRia.CalnovioProgrammingPoints;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.ProgrammingPoints.Common;
-using ZALDETIA.SchedulerNET.Common;
-using ZALDETIA.SchedulerNET.DataAccess;
 using ZALDETIA.SchedulerNET.Invoicing;
-using ZALDETIA.SchedulerNET.WorkOrderView.Manager.Wizard;
-using ZALDETIA.TrackingNET.DataAccess;
-using User = ZALDETIA.Common.Security.User;
 
 namespace ZALDETIA.SchedulerNET.Invoicing
 {

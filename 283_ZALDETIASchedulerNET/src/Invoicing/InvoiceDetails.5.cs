@@ -1,22 +1,12 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using OutSideUser = TormeVex.User.OutSideUser;
 using ZALDETIABox = TormeVex.ZALDETIABox;
-using ExceptionUI = TormeVex.ExceptionUI;
-using EditAddressForm = TormeVex.EditAddressForm;
-using SQLServerDataAccess = TormeVex.SQLServerDataAccess;
 using Invoice = TormeVex.Invoicing.Invoice;
 using InvoiceList = TormeVex.Invoicing.InvoiceList;
 using LIOrder = TormeVex.Invoicing.LIOrder;
-using OrderAddress = TormeVex.OrderAddress;
-using CustomerServiceRepLookup = TormeVex.CustomerServiceRepLookup;
 using TerminalServer = TormeVex.TerminalServer.TerminalServer;
-using IPrintableInvoice = TormeVex.Invoicing.IPrintableInvoice;
 using CreditMemoItem = TormeVex.Invoicing.CreditMemoItem;
-using CreditMemo = TormeVex.Invoicing.CreditMemo;
-using ExceptionData = ZALDETIA.DataAccess.SQLServerDataAccess.ExceptionData;
-using SchedulerDatabaseDataAccess = ZALDETIA.DataAccess.SchedulerDatabaseDataAccess;
 using IActiveReport = TormeVex.IActiveReport;
 
 namespace ZALDETIA.SchedulerNET.Invoicing

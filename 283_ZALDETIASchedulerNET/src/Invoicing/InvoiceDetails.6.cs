@@ -3,21 +3,11 @@ using System.Windows.Forms;
 using System.Drawing.Printing;
 
 using TormeVex;
-using TormeVex.Ordering; 
 using TormeVex.Invoicing; 
 using TormeVex.Quotation; 
-using TormeVex.Tracking; 
-using ZALDETIA.DataAccess; 
 using ZALDETIA.SchedulerNET;
 using ZALDETIA.ApplicationObject; 
-using ZALDETIA.SchedulerConfiguration; 
-using TormeVex.Configuration;
 using TormeVex.Security;
-using TormeVex.Quotation.Editor;
-using ZALDETIA.WorkOrderManagement;
-using ZALDETIA.ErrorHandler;
-using ZALDETIA.SchedulerNET.Sales;
-using ZALDETIA.InventoryManager.ClassLibrary; 
 
 namespace ZALDETIA.SchedulerNET.Invoicing
 { 

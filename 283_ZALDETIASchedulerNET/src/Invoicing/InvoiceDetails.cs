@@ -5,15 +5,10 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Windows.Forms;
 
-using ZALDETIA.SchedulerNET.ClassLibrary.AccountingREProxy.Refactor.Aspects.Tracing;
 using ZALDETIA.Errorhandler;
 using TormeVex;
-using TormeVex.Totals;
-using ZALDETIA.CommonUI;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.GeneralUI;
-using ZALDETIA.InventoryManager.ClassLibrary;
-using ZALDETIA.InventoryManager.ItemMasterControl;
 using WeltaRia.ProgrammingPoints;
 
 namespace ZALDETIA.SchedulerNET.Invoicing

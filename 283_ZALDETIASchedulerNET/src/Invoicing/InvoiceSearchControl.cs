@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using TormeVex;
 using TormeVex.Scheduling;
-using ZALDETIA.SchedulerNET.Module;
 
 namespace ZALDETIA.SchedulerNET.Invoicing
 {
@@ -44,7 +43,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
 
 
 		#region Public Method(s)
-		public void Initialize(ZALDETIA.DataFramework.DataAccess.BaseDataAccess dataAccess, SchedulerConfiguration config)
+		public void Initialize(BaseDataAccess dataAccess, SchedulerConfiguration config)
 		{
 			// Hidden to match the default "Have invoice? All". Only choosing "Yes" shows them
 			// again.

@@ -115,7 +115,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             lvCredits.Size = new Size(600, 192);
             lvCredits.TabIndex = 0;
             lvCredits.UseCompatibleStateImageBehavior = false;
-            lvCredits.View = View.Details;
+            lvCredits.View = System.Windows.Forms.View.Details;
             // 
             // chOrderNumber
             // 

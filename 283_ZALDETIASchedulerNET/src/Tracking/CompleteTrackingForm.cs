@@ -2,13 +2,7 @@ using System;
 using System.Drawing;
 using System.Windows.Forms;
 
-using Scheduler.ClassLibrary;
-using Scheduler.UI;
-using Scheduler.Configuration;
-using Scheduler.DataLibrary;
-using Scheduler.DataAccess;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.ErrorHandler;
 
 namespace ZALDETIA.SchedulerNET.Tracking
 {

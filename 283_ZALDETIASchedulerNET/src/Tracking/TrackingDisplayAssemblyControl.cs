@@ -21,7 +21,7 @@ namespace ZALDETIA.SchedulerNET.Tracking
         /// Set by DisplayAssembly and read by the Get methods and navigation handlers.
         /// </summary>
         private ZALDETIA.TrackingShared.Assembly m_oAssembly;
-        private ZALDETIA.TrackingShared.WorkOrder m_oWorkOrder;
+        private TormeVex.Scheduling.WorkOrder m_oWorkOrder;
 
         #region Component Designer code
         private System.Windows.Forms.Label label6;
@@ -532,9 +532,9 @@ namespace ZALDETIA.SchedulerNET.Tracking
         /// <see cref="ZALDETIA.TrackingShared.Assembly">Assembly</see> object.
         /// </param>
         /// <param name="wo">
-        /// <see cref="ZALDETIA.TrackingShared.WorkOrder">WorkOrder</see> object.
+        /// <see cref="TormeVex.Scheduling.WorkOrder">WorkOrder</see> object.
         /// </param>
-        public void DisplayAssembly(ZALDETIA.TrackingShared.Assembly assembly, ZALDETIA.TrackingShared.WorkOrder wo)
+        public void DisplayAssembly(ZALDETIA.TrackingShared.Assembly assembly, TormeVex.Scheduling.WorkOrder wo)
         {
             // Clears the previous assembly's values first, so a null assembly leaves every field
             // blank and the grid empty.

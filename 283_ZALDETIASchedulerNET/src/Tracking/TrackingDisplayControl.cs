@@ -11,10 +11,10 @@ using TormeVex;
 using TormeVex.Quotation;
 using TormeVex.Scheduling;
 using TormeVex.TerminalServer;
-using ZALDETIA.CommonUI;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.InventoryManager;
+using Container = System.ComponentModel.Container;
 using ZALDETIA.SchedulerNET.BarCoding;
 using ZALDETIA.SchedulerNET.Properties;
 using ZALDETIA.TrackingShared;
@@ -240,7 +240,7 @@ namespace ZALDETIA.SchedulerNET.Tracking
       fc.ShowDialog();
     }
 
-    private void trackingDisplayWorkOrderControl1_WOComment(ZALDETIA.TrackingShared.WorkOrder workOrder)
+    private void trackingDisplayWorkOrderControl1_WOComment(TormeVex.Scheduling.WorkOrder workOrder)
     {
       FormAddEditWorkOrderComment formCom = new FormAddEditWorkOrderComment();
       formCom.Initialize(m_oBaseDataAccess, workOrder.WorkOrderID);

@@ -1,7 +1,10 @@
 namespace TormeVex.Scheduling
 {
-    /// <summary>A scheduling machine group a part is assigned to.</summary>
+    /// <summary>A named group of machines that a schedule's output can go to.</summary>
     public class MachineGroup
     {
+        public int GroupID { get; set; }
+
+        public string GroupName { get; set; } = string.Empty;
     }
 }

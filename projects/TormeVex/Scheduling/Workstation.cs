@@ -1,7 +1,17 @@
 namespace TormeVex.Scheduling
 {
-    /// <summary>A scheduling workstation a report belongs to.</summary>
+    /// <summary>A workstation (work centre step) of a route or schedule: its daily capacity and the
+    /// capacity a work order or schedule uses on it.</summary>
     public class Workstation
     {
+        public int ID { get; set; }
+
+        public string Name { get; set; } = string.Empty;
+
+        public double MaxCapacity { get; set; }
+
+        public double CapacityUsed { get; set; }
+
+        public int MasterScheduleID { get; set; }
     }
 }

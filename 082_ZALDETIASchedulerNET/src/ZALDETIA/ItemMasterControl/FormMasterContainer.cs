@@ -18,6 +18,7 @@ using ZALDETIA.View;
 using ZALDETIA.Controls.VirtualListView;
 using ZALDETIA.User;
 using ZALDETIA.InventoryManager;
+using Branch = ZALDETIA.InventoryManager.Branch;
 
 namespace ZALDETIA.ItemMasterControl
 {

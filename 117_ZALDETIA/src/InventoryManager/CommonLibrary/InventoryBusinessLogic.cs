@@ -6,8 +6,6 @@ using System.Data;
 using System.Linq;
 using System.Text;
 using System.Xml;
-using ZALDETIA.InventoryManager.Configuration;
-using ZALDETIA.LanguageManager.CommonLibrary;
 
 namespace ZALDETIA.InventoryManager.CommonLibrary
 {
@@ -20,7 +18,7 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
         /// recorded as on-order stock for branchID. At the end the quote is locked and set to
         /// Pending.
         /// </summary>
-        public static Guid CreateQuoteTransaction(SchedulerNET.BaseDataAccess oDataAccess, ApplicationObject.clsApplicationObject oAppObject, List<InventoryItem> oArrayList, string IRNumber, DateTime dtPlanCompletionDate, int branchID, int internalRequisitionID)
+        public static Guid CreateQuoteTransaction(SchedulerNET.BaseDataAccess oDataAccess, ZALDETIA.ApplicationObject.clsApplicationObject oAppObject, List<InventoryItem> oArrayList, string IRNumber, DateTime dtPlanCompletionDate, int branchID, int internalRequisitionID)
         {
             string clientID = oDataAccess.SchedulerConfiguration.ClientID.ToString();
             string configuratorID = oDataAccess.SchedulerConfiguration.ConfiguratorID.ToString();

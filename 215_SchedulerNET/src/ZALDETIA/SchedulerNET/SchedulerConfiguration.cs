@@ -26,7 +26,7 @@ namespace ZALDETIA.SchedulerNET
     /// first receives a built-in default. Values found in the file's XML then replace those
     /// defaults. A few values are derived or forced after loading.
     /// </summary>
-    public class SchedulerConfiguration
+    public partial class SchedulerConfiguration
     {
         #region Constructors
         /// <summary>

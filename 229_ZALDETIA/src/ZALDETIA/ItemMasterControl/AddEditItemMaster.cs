@@ -17,7 +17,6 @@ using ZALDETIA.SchedulerNET;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.View;
-using WeltaRiaEditor.Parts;
 using Convert = System.Convert;
 
 namespace ZALDETIA.ItemMasterControl

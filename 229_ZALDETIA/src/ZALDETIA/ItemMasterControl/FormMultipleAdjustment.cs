@@ -9,6 +9,7 @@ using System.IO;
 using System.Text;
 using System.Windows.Forms;
 using System.Xml;
+using Message = System.Windows.Forms.Message;
 
 using ZALDETIA.ApplicationObject;
 using TormeVex;

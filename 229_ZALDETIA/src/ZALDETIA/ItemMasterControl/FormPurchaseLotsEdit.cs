@@ -6,7 +6,6 @@ using System.Drawing;
 using System.Windows.Forms;
 
 using TormeVex.Inventory;
-using TormeVex.Permissions;
 using TormeVex.Purchasing;
 using TormeVex.Scheduling;
 using ZALDETIA.InventoryManager;

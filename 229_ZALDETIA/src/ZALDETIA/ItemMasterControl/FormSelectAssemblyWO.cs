@@ -315,7 +315,7 @@ namespace ZALDETIA.ItemMasterControl
             this.lstAssmWO.Size = new Size(499, 476);
             this.lstAssmWO.TabIndex = 0;
             this.lstAssmWO.UseCompatibleStateImageBehavior = false;
-            this.lstAssmWO.View = View.Details;
+            this.lstAssmWO.View = System.Windows.Forms.View.Details;
             this.lstAssmWO.QueryItem += new VirtualListView.QueryItemHandler(this.lstAssmWO_QueryItem);
             // 
             // columnHeader1

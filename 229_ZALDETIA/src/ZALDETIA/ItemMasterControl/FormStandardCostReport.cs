@@ -7,6 +7,7 @@ using System.ComponentModel;
 using System.Collections.Generic;
 
 using ZedGraph;
+using Label = System.Windows.Forms.Label;
 
 using ZALDETIA.SchedulerNET;
 using ZALDETIA.Errorhandler;

@@ -10,8 +10,6 @@ using TormeVex.Purchasing;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.BaseControls;
 using TormeVex;
-using TormeVex.SpecialCharacter;
-using TormeVex.ConversionTools;
 
 using ZALDETIA.Errorhandler;
 using ZALDETIA.GeneralUI;
@@ -223,7 +221,7 @@ namespace ZALDETIA.ItemMasterControl
 
         }
 
-        private FormEditPurchaseOrder OnDisplayPurchaseOrder(CommonLibrary.Purchasing.DisplayPurchaseOrderEventInfo purchaseOrderInfo)
+        private FormEditPurchaseOrder OnDisplayPurchaseOrder(TormeVex.Purchasing.DisplayPurchaseOrderEventInfo purchaseOrderInfo)
         {
             if (DisplayPurchaseOrder != null)
                 return DisplayPurchaseOrder(purchaseOrderInfo);

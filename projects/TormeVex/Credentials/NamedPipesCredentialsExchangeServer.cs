@@ -1,0 +1,32 @@
+using System.IO;
+using System.IO.Pipes;
+using System.Text;
+
+namespace TormeVex.Credentials
+{
+    /// <summary>
+    /// Hands credentials to a program it starts: that program is given the argument
+    /// CommandLineParamName + server ID, and reads the user name and password from the named pipe
+    /// of that ID (NamedPipesCredentialsExchangeClient), each a length-prefixed UTF-8 string.
+    /// </summary>
+    public class NamedPipesCredentialsExchangeServer
+    {
+        /// <summary>The command line argument's prefix (lower case) before the server ID.</summary>
+        public const string CommandLineParamName = "credentialsserver:";
+
+        /// <summary>Waits (up to the timeout, milliseconds) for the client of the pipe ServerID and writes the credentials to it.</summary>
+        public void WriteData(string ServerID, UserInfo Credentials, int Timeout)
+        {
+            using (NamedPipeServerStream oPipe = new NamedPipeServerStream(ServerID, PipeDirection.Out, 1, PipeTransmissionMode.Byte, PipeOptions.Asynchronous))
+            {
+                if (!oPipe.BeginWaitForConnection(null, null).AsyncWaitHandle.WaitOne(Timeout))
+                    throw new System.TimeoutException("No program read the credentials of " + ServerID + ".");
+                using (BinaryWriter oWriter = new BinaryWriter(oPipe, Encoding.UTF8))
+                {
+                    oWriter.Write(Credentials.UserName ?? string.Empty);
+                    oWriter.Write(Credentials.Password ?? string.Empty);
+                }
+            }
+        }
+    }
+}

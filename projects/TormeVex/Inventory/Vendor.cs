@@ -1,0 +1,6 @@
+namespace TormeVex.Inventory
+{
+    public class Vendor
+    {
+    }
+}

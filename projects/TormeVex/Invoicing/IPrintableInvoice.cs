@@ -1,0 +1,6 @@
+namespace TormeVex.Invoicing
+{
+    public interface IPrintableInvoice
+    {
+    }
+}

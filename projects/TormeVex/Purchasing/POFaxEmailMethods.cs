@@ -1,0 +1,14 @@
+namespace TormeVex.Purchasing
+{
+    public enum POFaxEmailMethods
+    {
+        Email,
+        InternetFax,
+        NoFax,
+        NoFaxWithVendorIntegration,
+        None,
+        NotSpecified,
+        PrintPurchaseOrder,
+        PrintWithVendorIntegration
+    }
+}

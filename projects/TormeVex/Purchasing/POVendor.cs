@@ -1,0 +1,6 @@
+namespace TormeVex.Purchasing
+{
+    public class POVendor
+    {
+    }
+}

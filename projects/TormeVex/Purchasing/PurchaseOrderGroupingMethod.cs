@@ -1,0 +1,7 @@
+namespace TormeVex.Purchasing
+{
+    public enum PurchaseOrderGroupingMethod
+    {
+        NoGrouping
+    }
+}

@@ -1,0 +1,8 @@
+namespace TormeVex.Purchasing
+{
+    public enum PurchaseOrderSearchPrintType
+    {
+        Combined,
+        Individual
+    }
+}

@@ -1,0 +1,26 @@
+using System;
+
+namespace TormeVex.Scheduling
+{
+    /// <summary>One scheduled assembly of a work order (a sequence number in a run), with its
+    /// order, line and delivery data.</summary>
+    public class AssemblySequence
+    {
+        public int AssemblySequenceID { get; set; }
+        public int SequenceNumber { get; set; }
+        public string AssemblyName { get; set; } = string.Empty;
+        public string AssemblyDescription { get; set; } = string.Empty;
+        public string ExtraData1 { get; set; } = string.Empty;
+        public string WorkOrderID { get; set; } = string.Empty;
+        public string WorkOrderNumber { get; set; } = string.Empty;
+        public string SalesOrderNumber { get; set; } = string.Empty;
+        public string ClientName { get; set; } = string.Empty;
+        public Guid LineItemID { get; set; }
+        public int LineItemMasterNumber { get; set; }
+        public int LineItemNumber { get; set; }
+        public bool IsLoaded { get; set; }
+        public ScheduledStatus DeliveryStatus { get; set; }
+        public int SkippedDeliveryBackOrderReasonID { get; set; }
+        public string SkippedDeliveryComment { get; set; } = string.Empty;
+    }
+}

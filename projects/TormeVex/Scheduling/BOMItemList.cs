@@ -1,0 +1,9 @@
+using System.Collections.Generic;
+
+namespace TormeVex.Scheduling
+{
+    /// <summary>A work order's bill-of-materials entries.</summary>
+    public class BOMItemList : List<BOMItem>
+    {
+    }
+}

@@ -1,0 +1,316 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using TormeVex;
+using TormeVex.Scheduling;
+using ZALDETIA.InventoryManager;
+
+namespace ZALDETIA.SchedulerNET
+{
+    /// <summary>The scheduler data access's inventory and purchasing calls.</summary>
+    public partial class BaseDataAccess
+    {
+        #region Items and locations
+        public virtual InventoryItem GetInventoryItem(int ItemMasterID)
+        {
+            return GetInventoryItem(ItemMasterID.ToString());
+        }
+
+        public virtual InventoryItem GetInventoryItem(string ItemMasterID)
+        {
+            DataTable table = Query("GetInventoryItem", "@ItemMasterID", ItemMasterID);
+            return table.Rows.Count == 0 ? null : FillObject<InventoryItem>(table.Rows[0]);
+        }
+
+        public virtual InventoryItem GetInventoryItemByCode(string Code)
+        {
+            DataTable table = Query("GetInventoryItemByCode", "@Code", Code);
+            return table.Rows.Count == 0 ? null : FillObject<InventoryItem>(table.Rows[0]);
+        }
+
+        public virtual int GetInventoryItemIDByCode(string Code)
+        {
+            return Convert.ToInt32(Scalar("GetInventoryItemIDByCode", "@Code", Code) ?? 0);
+        }
+
+        /// <summary>Saves the item's changes (ordered quantity of a purchase order line, costs).</summary>
+        public virtual void SaveInventoryItem(InventoryItem Original, InventoryItem Modified, string WorkOrderID, string PurchaseOrderID, string BranchID)
+        {
+            Execute("SaveInventoryItem", "@ItemMasterID", Modified.ItemID, "@WorkOrderID", WorkOrderID, "@PurchaseOrderID", PurchaseOrderID,
+                "@BranchID", BranchID, "@OrderedQuantityChange", Modified.OrderedQuantity - (Original == null ? 0 : Original.OrderedQuantity));
+        }
+
+        public virtual ItemLocationList GetItemLocation(int ItemMasterID)
+        {
+            ItemLocationList locations = new ItemLocationList();
+            locations.AddRange(FillList<ItemLocation>(Query("GetItemLocation", "@ItemMasterID", ItemMasterID)));
+            return locations;
+        }
+
+        public virtual void SaveItemLocationDefaultVendor(ItemLocation Location)
+        {
+            Execute("SaveItemLocationDefaultVendor", "@ItemMasterID", Location.ItemMasterID, "@BranchID", Location.BranchID, "@VendorID", Location.DefaultVendorID);
+        }
+
+        public virtual List<VendorPart> GetVendorsForPart(int ItemMasterID)
+        {
+            return FillList<VendorPart>(Query("GetVendorsForPart", "@ItemMasterID", ItemMasterID));
+        }
+
+        /// <summary>Saves the changed rows of the vendor lead times by location.</summary>
+        public virtual void SaveVendorPartLocations(DataTable LeadTimes)
+        {
+            DataTable changes = LeadTimes.GetChanges(DataRowState.Added | DataRowState.Modified);
+            if (changes != null)
+            {
+                foreach (DataRow row in changes.Rows)
+                    Execute("SaveVendorPartLocation", "@VendorPartID", row["VendorPartID"], "@BranchID", row["BranchID"], "@LeadTime", row["LeadTime"]);
+            }
+            LeadTimes.AcceptChanges();
+        }
+
+        /// <summary>Adjusts an item's quantities at a location and records the inventory transaction.</summary>
+        public virtual void UpdateItemLocationAndInventoryTransaction(int ItemMasterID, int BranchID, double OrderedQuantityAdjustment,
+            double OnHandQuantityAdjustment, double CommittedQuantityAdjustment, double AvailableQuantityAdjustment, double WIPQuantityAdjustment,
+            double AllocatedQuantityAdjustment, double BackOrderedQuantityAdjustment, string Comment, string DocumentNumber, int DocumentID,
+            InventoryTransactionDocType DocumentType, double UnitCost, double ExtendedCost, int VendorID, int LotID, string ReasonCode,
+            DateTime? TransactionDate, Guid UserID, int PurchaseOrderID, string DocumentCode, TransactionSources Source, int ContainerID,
+            int SubLocationID, UpdateSubLocationInfo SubLocationInfo)
+        {
+            Execute("UpdateItemLocationAndInventoryTransaction",
+                "@ItemMasterID", ItemMasterID, "@BranchID", BranchID, "@OrderedQuantityAdjustment", OrderedQuantityAdjustment,
+                "@OnHandQuantityAdjustment", OnHandQuantityAdjustment, "@CommittedQuantityAdjustment", CommittedQuantityAdjustment,
+                "@AvailableQuantityAdjustment", AvailableQuantityAdjustment, "@WIPQuantityAdjustment", WIPQuantityAdjustment,
+                "@AllocatedQuantityAdjustment", AllocatedQuantityAdjustment, "@BackOrderedQuantityAdjustment", BackOrderedQuantityAdjustment,
+                "@Comment", Comment, "@DocumentNumber", DocumentNumber, "@DocumentID", DocumentID, "@DocumentType", (int)DocumentType,
+                "@UnitCost", UnitCost, "@ExtendedCost", ExtendedCost, "@VendorID", VendorID, "@LotID", LotID, "@ReasonCode", ReasonCode,
+                "@TransactionDate", TransactionDate, "@UserID", UserID, "@PurchaseOrderID", PurchaseOrderID, "@DocumentCode", DocumentCode,
+                "@Source", (int)Source, "@ContainerID", ContainerID,
+                "@SubLocationID", SubLocationInfo != null && SubLocationInfo.SubLocationID.HasValue ? SubLocationInfo.SubLocationID.Value : SubLocationID);
+        }
+
+        public virtual bool HasAnyInventoryInSubLocation(int ItemMasterID, int BranchID)
+        {
+            return Convert.ToInt32(Scalar("HasAnyInventoryInSubLocation", "@ItemMasterID", ItemMasterID, "@BranchID", BranchID) ?? 0) > 0;
+        }
+
+        public static List<Tuple<int, string>> GetParentLocationsForSubLocationsForm()
+        {
+            return Shared().Query("GetParentLocationsForSubLocationsForm").Rows.Cast<DataRow>()
+                .Select(r => Tuple.Create(Convert.ToInt32(r[0]), Convert.ToString(r[1]))).ToList();
+        }
+
+        public static List<SubLocationForItem> GetSubLocationsForItem(int ItemMasterID, bool IncludeEmpty)
+        {
+            return FillList<SubLocationForItem>(Shared().Query("GetSubLocationsForItem", "@ItemMasterID", ItemMasterID, "@IncludeEmpty", IncludeEmpty));
+        }
+
+        public virtual List<SubLocation> GetSubLocationsSorted(int LocationID)
+        {
+            List<SubLocation> subLocations = FillList<SubLocation>(Query("GetSubLocations", "@LocationID", LocationID));
+            subLocations.Sort();
+            return subLocations;
+        }
+
+        public virtual void RemoveItemFromSubLocation(int ItemMasterID, int SubLocationID)
+        {
+            Execute("RemoveItemFromSubLocation", "@ItemMasterID", ItemMasterID, "@SubLocationID", SubLocationID);
+        }
+        #endregion
+
+        #region Units of measure
+        public virtual string GetDefaultPurchaseUnitOfMeasure(string ItemMasterID)
+        {
+            return Convert.ToString(Scalar("GetDefaultPurchaseUnitOfMeasure", "@ItemMasterID", ItemMasterID));
+        }
+
+        /// <summary>The item's units of measure with their conversion factors to its stocking unit.</summary>
+        public virtual Hashtable GetUnitOfMeasureConversionFactors(string ItemMasterID)
+        {
+            Hashtable factors = new Hashtable();
+            foreach (DataRow row in Query("GetUnitsOfMeasureForItemMaster", "@ItemMasterID", ItemMasterID).Rows)
+                factors[Convert.ToString(row["Name"])] = Convert.ToDouble(row["ConversionFactor"]);
+            return factors;
+        }
+
+        public virtual DataTable GetUnitsOfMeasureForItemMaster(int ItemMasterID)
+        {
+            return Query("GetUnitsOfMeasureForItemMaster", "@ItemMasterID", ItemMasterID);
+        }
+
+        public virtual DataTable GetUomInformationForItem(int ItemMasterID)
+        {
+            return Query("GetUomInformationForItem", "@ItemMasterID", ItemMasterID);
+        }
+
+        public virtual DataTable GetUomInformationForItems(List<int> ItemMasterIDs)
+        {
+            return Query("GetUomInformationForItems", "@ItemMasterIDs", string.Join(",", ItemMasterIDs));
+        }
+
+        /// <summary>Saves the added, changed and deleted units of measure of the table.</summary>
+        public virtual void SaveUnitsOfMeasure(DataTable Units)
+        {
+            DataTable changes = Units.GetChanges();
+            if (changes != null)
+            {
+                foreach (DataRow row in changes.Rows)
+                {
+                    if (row.RowState == DataRowState.Deleted)
+                        Execute("DeleteUnitOfMeasure", "@UnitID", row["UnitID", DataRowVersion.Original]);
+                    else
+                        Execute("SaveUnitOfMeasure", "@UnitID", row["UnitID"], "@ItemMasterID", row["ItemMasterID"], "@Name", row["Name"], "@ConversionFactor", row["ConversionFactor"]);
+                }
+            }
+            Units.AcceptChanges();
+        }
+
+        public virtual void SaveInventoryTransactionReason(int ItemMasterID, List<string> Reasons)
+        {
+            foreach (string reason in Reasons)
+                Execute("SaveInventoryTransactionReason", "@ItemMasterID", ItemMasterID, "@Reason", reason);
+        }
+
+        /// <summary>Converts the item's purchase lot quantities by the factor (a new stocking unit).</summary>
+        public virtual void ConvertPurchaseLotQuantities(double Factor, int ItemMasterID)
+        {
+            Execute("ConvertPurchaseLotQuantities", "@Factor", Factor, "@ItemMasterID", ItemMasterID);
+        }
+        #endregion
+
+        #region Inventory counts
+        public virtual DataTable GetInventoryCounts(bool IncludeClosed, bool IncludeConfirmed)
+        {
+            return Query("GetInventoryCounts", "@IncludeClosed", IncludeClosed, "@IncludeConfirmed", IncludeConfirmed);
+        }
+
+        public virtual DataTable GetInventoryCountParts(int InventoryCountID, bool OnlyCounted)
+        {
+            return Query("GetInventoryCountParts", "@InventoryCountID", InventoryCountID, "@OnlyCounted", OnlyCounted);
+        }
+
+        public virtual DataTable GetInventoryCountPartsTags(int InventoryCountID)
+        {
+            return Query("GetInventoryCountPartsTags", "@InventoryCountID", InventoryCountID);
+        }
+
+        public virtual DataTable GetInventoryCountVarianceReasons(bool ActiveOnly)
+        {
+            return Query("GetInventoryCountVarianceReasons", "@ActiveOnly", ActiveOnly);
+        }
+
+        public virtual DataTable GetNewInventoryCountParts(List<int> ItemMasterIDs, int BranchID)
+        {
+            return Query("GetNewInventoryCountParts", "@ItemMasterIDs", string.Join(",", ItemMasterIDs), "@BranchID", BranchID);
+        }
+
+        /// <summary>Saves the count's header row, then its parts and their tags.</summary>
+        public virtual void SaveInventoryCount(DataRow InventoryCount, DataTable Parts, DataTable PartsTags)
+        {
+            Execute("SaveInventoryCount", "@InventoryCountID", InventoryCount["InventoryCountID"], "@Closed", InventoryCount["Closed"],
+                "@StartDate", InventoryCount["StartDate"], "@EndDate", InventoryCount["EndDate"]);
+            foreach (DataRow part in Parts.Rows)
+            {
+                if (part.RowState != DataRowState.Deleted)
+                    Execute("SaveInventoryCountPart", "@InventoryCountID", InventoryCount["InventoryCountID"], "@ItemMasterID", part["ItemMasterID"], "@CountedQuantity", part["CountedQuantity"]);
+            }
+            foreach (DataRow tag in PartsTags.Rows)
+            {
+                if (tag.RowState != DataRowState.Deleted)
+                    Execute("SaveInventoryCountPartTag", "@InventoryCountID", InventoryCount["InventoryCountID"], "@ItemMasterID", tag["ItemMasterID"], "@TagNumber", tag["TagNumber"], "@Quantity", tag["Quantity"]);
+            }
+        }
+        #endregion
+
+        #region Purchase lots, vendors and purchase orders
+        public virtual DataSet GetPurchaseLots(string PurchaseOrderID)
+        {
+            return QuerySet("GetPurchaseLots", "@PurchaseOrderID", PurchaseOrderID);
+        }
+
+        public virtual DataSet GetPurchaseLotsByItem(int ItemMasterID)
+        {
+            return QuerySet("GetPurchaseLotsByItem", "@ItemMasterID", ItemMasterID);
+        }
+
+        /// <summary>Saves the added and changed purchase lots of the data set's first table.</summary>
+        public virtual void SavePurchaseLots(DataSet PurchaseLots)
+        {
+            DataTable changes = PurchaseLots.Tables.Count > 0 ? PurchaseLots.Tables[0].GetChanges(DataRowState.Added | DataRowState.Modified) : null;
+            if (changes != null)
+            {
+                foreach (DataRow row in changes.Rows)
+                    Execute("SavePurchaseLot", "@LotID", row["LotID"], "@ItemID", row["ItemID"], "@PurchaseOrderID", row["PurchaseOrderID"],
+                        "@BranchID", row["BranchID"], "@QuantityOrdered", row["QuantityOrdered"], "@QuantityReceived", row["QuantityReceived"]);
+            }
+            PurchaseLots.AcceptChanges();
+        }
+
+        /// <summary>Recomputes the item's average cost after the quantity received on the date.</summary>
+        public virtual void UpdatePurchaseLotAverageCost(string ItemID, DateTime ReceivedDate, double ReceivedQuantity)
+        {
+            Execute("UpdatePurchaseLotAverageCost", "@ItemID", ItemID, "@ReceivedDate", ReceivedDate, "@ReceivedQuantity", ReceivedQuantity);
+        }
+
+        /// <summary>Recomputes the item's average cost from its purchase lots (all of them, or the received ones).</summary>
+        public virtual void UpdatePurchaseLotAverageCost(int ItemID, bool IncludeUnreceived)
+        {
+            Execute("UpdatePurchaseLotAverageCostForItem", "@ItemID", ItemID, "@IncludeUnreceived", IncludeUnreceived);
+        }
+
+        public virtual DataTable GetVendor(string VendorID)
+        {
+            return Query("GetVendor", "@VendorID", VendorID);
+        }
+
+        public virtual DataTable GetPurchaseOrder(string ID, byte Status)
+        {
+            return Query("GetPurchaseOrder", "@ID", ID, "@Status", Status);
+        }
+
+        public virtual DataTable GetPurchaseOrder(string WorkOrderID, byte Status, string PartSequenceID)
+        {
+            return Query("GetPurchaseOrderForPart", "@WorkOrderID", WorkOrderID, "@Status", Status, "@PartSequenceID", PartSequenceID);
+        }
+
+        public virtual ZALDETIA.InventoryManager.PurchaseOrder LoadPurchaseOrder(int PurchaseOrderID, bool LoadLines)
+        {
+            DataTable table = Query("LoadPurchaseOrder", "@PurchaseOrderID", PurchaseOrderID, "@LoadLines", LoadLines);
+            return table.Rows.Count == 0 ? null : FillObject<ZALDETIA.InventoryManager.PurchaseOrder>(table.Rows[0]);
+        }
+
+        public virtual void SavePurchaseOrder(ZALDETIA.InventoryManager.PurchaseOrder PurchaseOrder, bool SaveLines)
+        {
+            Execute("SavePurchaseOrder", "@PurchaseOrderID", PurchaseOrder.PurchaseOrderID, "@PONumber", PurchaseOrder.PONumber,
+                "@VendorID", PurchaseOrder.VendorID, "@SaveLines", SaveLines);
+        }
+        #endregion
+
+        #region Work orders and assemblies to transfer
+        /// <summary>The work orders of the ID list (or of the container), for an inventory transfer.</summary>
+        public virtual List<WorkOrder> GetWorkorder(string IDs, int ContainerID, bool Loaded, bool FromContainer, bool IncludeShipped)
+        {
+            return FillList<WorkOrder>(Query("GetWorkordersForTransfer", "@IDs", IDs, "@ContainerID", ContainerID, "@Loaded", Loaded,
+                "@FromContainer", FromContainer, "@IncludeShipped", IncludeShipped));
+        }
+
+        /// <summary>The assemblies of the ID list (or of the container), for an inventory transfer.</summary>
+        public virtual List<AssemblySequence> GetAssembly(string IDs, int ContainerID, bool Loaded, bool FromContainer, bool IncludeShipped)
+        {
+            return FillList<AssemblySequence>(Query("GetAssembliesForTransfer", "@IDs", IDs, "@ContainerID", ContainerID, "@Loaded", Loaded,
+                "@FromContainer", FromContainer, "@IncludeShipped", IncludeShipped));
+        }
+
+        /// <summary>The work orders or assemblies whose number matches the text.</summary>
+        public virtual List<object> SearchAssemblyWO(string SearchText, int ContainerID, ItemTypeInventoryTransfer ItemType, bool FromContainer)
+        {
+            DataTable table = Query("SearchAssemblyWO", "@SearchText", SearchText, "@ContainerID", ContainerID, "@ItemType", (int)ItemType, "@FromContainer", FromContainer);
+            return ItemType == ItemTypeInventoryTransfer.Assembly
+                ? FillList<AssemblySequence>(table).Cast<object>().ToList()
+                : FillList<WorkOrder>(table).Cast<object>().ToList();
+        }
+        #endregion
+    }
+}

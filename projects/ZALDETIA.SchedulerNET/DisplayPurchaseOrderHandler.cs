@@ -1,0 +1,4 @@
+namespace ZALDETIA.SchedulerNET
+{
+    public delegate void DisplayPurchaseOrderHandler(object sender, System.EventArgs e);
+}

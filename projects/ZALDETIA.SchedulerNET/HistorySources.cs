@@ -1,0 +1,7 @@
+namespace ZALDETIA.SchedulerNET
+{
+    public enum HistorySources
+    {
+
+    }
+}

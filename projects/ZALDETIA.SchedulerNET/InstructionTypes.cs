@@ -1,0 +1,8 @@
+namespace ZALDETIA.SchedulerNET
+{
+    public enum InstructionTypes
+    {
+        GrilleDimensionH,
+        GrilleDimensionW
+    }
+}

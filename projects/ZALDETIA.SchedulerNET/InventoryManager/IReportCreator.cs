@@ -1,0 +1,6 @@
+namespace ZALDETIA.InventoryManager
+{
+    public interface IReportCreator
+    {
+    }
+}

@@ -1,0 +1,12 @@
+namespace ZALDETIA.InventoryManager
+{
+    public enum OriginalFieldType
+    {
+        Add,
+        Divide,
+        Lookup,
+        Multiply,
+        Static,
+        Subtract
+    }
+}

@@ -1,0 +1,11 @@
+namespace ZALDETIA.InventoryManager
+{
+    public enum StartImportStatus
+    {
+        None,
+        NotFound,
+        NotImportable,
+        Success,
+        XmlError
+    }
+}

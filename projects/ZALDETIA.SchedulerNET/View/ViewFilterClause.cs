@@ -1,0 +1,47 @@
+using System;
+using System.Globalization;
+using System.Text.RegularExpressions;
+
+namespace ZALDETIA.View
+{
+    /// <summary>
+    /// Evaluates one filter clause of a view column against a row's value: an operator (=, &lt;&gt;,
+    /// &lt;, &gt;, &lt;=, &gt;=, LIKE, NOT LIKE) and a literal, quoted or not ("= 'A'", "&gt;= 10",
+    /// "LIKE 'AB%'"). Values compare as the column's type.
+    /// </summary>
+    public static class ViewFilterClause
+    {
+        private static readonly Regex Clause = new Regex(@"^\s*(NOT\s+LIKE|LIKE|<>|!=|<=|>=|=|<|>)\s*(.*?)\s*$", RegexOptions.IgnoreCase);
+
+        public static bool Matches(string clause, string value, Type columnType)
+        {
+            Match match = Clause.Match(clause ?? string.Empty);
+            if (!match.Success)
+                return true;
+            string op = Regex.Replace(match.Groups[1].Value.ToUpperInvariant(), @"\s+", " ");
+            string literal = match.Groups[2].Value;
+            if (literal.Length >= 2 && literal[0] == '\'' && literal[literal.Length - 1] == '\'')
+                literal = literal.Substring(1, literal.Length - 2).Replace("''", "'");
+            value = value ?? string.Empty;
+
+            if (op == "LIKE" || op == "NOT LIKE")
+            {
+                string pattern = "^" + Regex.Escape(literal).Replace("%", ".*").Replace("_", ".") + "$";
+                bool like = Regex.IsMatch(value, pattern, RegexOptions.IgnoreCase | RegexOptions.Singleline);
+                return op == "LIKE" ? like : !like;
+            }
+
+            int result = SortByViewColumn.CompareValues(value, literal, columnType);
+            switch (op)
+            {
+                case "=": return result == 0;
+                case "<>":
+                case "!=": return result != 0;
+                case "<": return result < 0;
+                case ">": return result > 0;
+                case "<=": return result <= 0;
+                default: return result >= 0;
+            }
+        }
+    }
+}

@@ -1,0 +1,33 @@
+using System;
+using System.Diagnostics;
+
+namespace ZALDETIA.View
+{
+    /// <summary>Times a block (using ... { }): on Dispose it writes the method, message and elapsed
+    /// milliseconds to the trace.</summary>
+    public class ViewPerformanceTimer : IDisposable
+    {
+        private readonly Stopwatch m_oWatch = Stopwatch.StartNew();
+
+        public ViewPerformanceTimer(string MethodName, string Message)
+        {
+            this.MethodName = MethodName;
+            this.Message = Message;
+        }
+
+        public string MethodName { get; private set; }
+
+        public string Message { get; private set; }
+
+        public long ElapsedMilliseconds
+        {
+            get { return m_oWatch.ElapsedMilliseconds; }
+        }
+
+        public void Dispose()
+        {
+            m_oWatch.Stop();
+            Trace.WriteLine(MethodName + ": " + Message + " (" + m_oWatch.ElapsedMilliseconds + " ms)");
+        }
+    }
+}

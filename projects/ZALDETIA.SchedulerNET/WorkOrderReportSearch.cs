@@ -1,0 +1,6 @@
+namespace ZALDETIA.SchedulerNET
+{
+    public class WorkOrderReportSearch
+    {
+    }
+}
