@@ -171,6 +171,10 @@ namespace TormeVex.Security
         public string DecryptAndUpdateIP(string filesource, string ipfilesource)
         {
             System.Collections.Generic.List<FileInfo> ipFiles = new System.Collections.Generic.List<FileInfo>();
+            // Callers build Windows paths; this machine's separator is put in before the files are looked up.
+            filesource = filesource.Replace('\\', Path.DirectorySeparatorChar);
+            if (!string.IsNullOrEmpty(ipfilesource))
+                ipfilesource = ipfilesource.Replace('\\', Path.DirectorySeparatorChar);
             if (!string.IsNullOrEmpty(ipfilesource) && File.Exists(ipfilesource))
                 ipFiles.Add(new FileInfo(ipfilesource));
             return DecryptAndUpdateIP(new System.Collections.Generic.List<FileInfo> { new FileInfo(filesource) }, ipFiles);

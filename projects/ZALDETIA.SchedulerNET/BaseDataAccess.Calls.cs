@@ -108,6 +108,13 @@ namespace ZALDETIA.SchedulerNET
             foreach (AssemblySequence sequence in Sequences)
                 Execute("UpdateAssemblyViewItemPMS", "@AssemblySequenceID", sequence.AssemblySequenceID, "@Bin", Bin, "@Cart", Cart);
         }
+
+        /// <summary>Writes a cart and bin number to the view items' assemblies.</summary>
+        public virtual void UpdateAssemblyViewItem(List<IViewTag> ViewTags, string Bin, string Cart)
+        {
+            foreach (IViewTag tag in ViewTags)
+                Execute("UpdateAssemblyViewItem", "@SequenceID", tag.SequenceID, "@Bin", Bin, "@Cart", Cart);
+        }
         #endregion
 
         #region Views and links
@@ -284,7 +291,7 @@ namespace ZALDETIA.SchedulerNET
         {
             using (SqlCommand command = new SqlCommand("SELECT COUNT(*) FROM [" + TableName.Replace("]", "]]") + "]", Connection))
             {
-                command.CommandTimeout = m_oSchedulerConfig.CommandTimeOut;
+                command.CommandTimeout = SchedulerConfiguration.CommandTimeOut;
                 if (Connection.State != ConnectionState.Open)
                     await Connection.OpenAsync().ConfigureAwait(false);
                 return Convert.ToInt32(await command.ExecuteScalarAsync().ConfigureAwait(false));

@@ -45,7 +45,7 @@ namespace ZALDETIA.SchedulerNET
 
         public BaseDataAccess()
         {
-            m_oSchedulerConfig = s_oLastConfig ?? new SchedulerConfiguration();
+            m_oSchedulerConfig = s_oLastConfig;
         }
 
         /// <summary>Sets the connection strings, the configuration and the signed-in user.</summary>
@@ -63,9 +63,10 @@ namespace ZALDETIA.SchedulerNET
         }
 
         #region Properties
+        /// <summary>The configuration given to Initialize; without one, the scheduler's configuration file is read on first use.</summary>
         public SchedulerConfiguration SchedulerConfiguration
         {
-            get { return m_oSchedulerConfig; }
+            get { return m_oSchedulerConfig ?? (m_oSchedulerConfig = new SchedulerConfiguration()); }
         }
 
         /// <summary>The signed-in user, whose rights GetUserSecurity checks.</summary>
@@ -73,12 +74,12 @@ namespace ZALDETIA.SchedulerNET
 
         public string CalnovioConnectionString
         {
-            get { return m_sCalnovioConnectionString.Length > 0 ? m_sCalnovioConnectionString : m_oSchedulerConfig.SchedulerConnectionString; }
+            get { return m_sCalnovioConnectionString.Length > 0 ? m_sCalnovioConnectionString : SchedulerConfiguration.SchedulerConnectionString; }
         }
 
         public string FENMEROConnectionString
         {
-            get { return m_sFENMEROConnectionString.Length > 0 ? m_sFENMEROConnectionString : m_oSchedulerConfig.FENMEROConnectionString; }
+            get { return m_sFENMEROConnectionString.Length > 0 ? m_sFENMEROConnectionString : SchedulerConfiguration.FENMEROConnectionString; }
         }
 
         public string BraberenConnectionString
@@ -88,7 +89,7 @@ namespace ZALDETIA.SchedulerNET
 
         public string ParadigmPlusConnectionString
         {
-            get { return m_sParadigmPlusConnectionString.Length > 0 ? m_sParadigmPlusConnectionString : m_oSchedulerConfig.ParadigmPlusConnectionString; }
+            get { return m_sParadigmPlusConnectionString.Length > 0 ? m_sParadigmPlusConnectionString : SchedulerConfiguration.ParadigmPlusConnectionString; }
         }
         #endregion
 
@@ -117,7 +118,7 @@ namespace ZALDETIA.SchedulerNET
 
         protected void SetCommandTimeOut(ref SqlCommand command)
         {
-            command.CommandTimeout = m_oSchedulerConfig.CommandTimeOut;
+            command.CommandTimeout = SchedulerConfiguration.CommandTimeOut;
         }
 
         /// <summary>A stored procedure call with its parameters, given as name and value pairs

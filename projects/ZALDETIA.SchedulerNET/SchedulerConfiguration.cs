@@ -21,5 +21,14 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Whether the quoting database has the latest schema (compressed header and
         /// small date columns); false for the older one.</summary>
         public bool SwitchToLatestBraberenDBSchemaVersion { get; set; }
+
+        /// <summary>
+        /// The assembly's path in the backslash form the folder code cuts at; under Mono the
+        /// path comes with slashes, and MONO_IOMAP opens the backslash form.
+        /// </summary>
+        private static string AssemblyLocation
+        {
+            get { return typeof(SchedulerConfiguration).Assembly.Location.Replace('/', '\\'); }
+        }
     }
 }

@@ -524,7 +524,7 @@ namespace ZALDETIA.SchedulerNET
             // assembly at "C:\app\Lib.dll", the string becomes "Data Source=C:\app\mpview.sdf;"
             // followed by the password part. The cut at the last backslash removes the file name
             // and keeps the folder.
-            LocalCacheDBConnectionstring = "Data Source=" + typeof(SchedulerConfiguration).Assembly.Location;
+            LocalCacheDBConnectionstring = "Data Source=" + AssemblyLocation;
             LocalCacheDBConnectionstring = LocalCacheDBConnectionstring.Substring(0, LocalCacheDBConnectionstring.LastIndexOf("\\"));
             LocalCacheDBConnectionstring += "\\mpview.sdf;Password = '<LOCAL_CACHE_DB_PASSWORD>';";
             ReduceCacheViewRefreshRateAfterIntervals = 3;
@@ -616,11 +616,11 @@ namespace ZALDETIA.SchedulerNET
         {
             // The stored application path always ends in a backslash. For example,
             // "C:\app\Lib.dll" becomes "C:\app\". Callers can append a file name directly.
-            m_ApplicationPath = typeof(SchedulerConfiguration).Assembly.Location;
+            m_ApplicationPath = AssemblyLocation;
             m_ApplicationPath = m_ApplicationPath.Substring(0, m_ApplicationPath.LastIndexOf("\\")) + "\\";
 
             Encryption encryption = new Encryption();
-            string assemblyFolder = typeof(SchedulerConfiguration).Assembly.Location;
+            string assemblyFolder = AssemblyLocation;
             string configFolder;
             // When a config path is given, it names the folder itself. The appended backslash lets
             // the shared LastIndexOf step below keep the whole path. For example, "D:\cfg" becomes
@@ -629,7 +629,7 @@ namespace ZALDETIA.SchedulerNET
             if (sConfigFilePath != null && sConfigFilePath.Length > 0)
                 configFolder = sConfigFilePath + "\\";
             else
-                configFolder = typeof(SchedulerConfiguration).Assembly.Location;
+                configFolder = AssemblyLocation;
 
             configFolder = configFolder.Substring(0, configFolder.LastIndexOf("\\"));
             string encryptedConfigFile = configFolder + "\\scheduler.config.enc";

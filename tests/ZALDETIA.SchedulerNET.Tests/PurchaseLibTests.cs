@@ -1,0 +1,74 @@
+using System.Collections;
+using System.Collections.Generic;
+using TormeVex.Scheduling;
+using Xunit;
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    public class PurchaseLibTests
+    {
+        private static readonly RecordingDataAccess Data = RecordingDataAccess.Configured("");
+
+        private static PurchasedPart Part(string number, double quantity, PurchasedPartStatusEnum status)
+        {
+            PurchasedPart part = new PurchasedPart(Data);
+            part.PartNumber = number;
+            part.Description = "Lock";
+            part.LineItemID = "L1";
+            part.Quantity = quantity;
+            part.Status = status;
+            return part;
+        }
+
+        [Fact]
+        public void IdenticalLinesMergeIntoOneNumberedLine()
+        {
+            ArrayList lines = new ArrayList
+            {
+                Part("A", 2, PurchasedPartStatusEnum.Open),
+                Part("B", 1, PurchasedPartStatusEnum.Open),
+                Part("A", 3, PurchasedPartStatusEnum.Received),
+            };
+
+            List<PurchasedPart> merged = PurchaseLib.CombineIdenticalPurchasedParts(lines);
+
+            Assert.Equal(2, merged.Count);
+            Assert.Equal("A", merged[0].PartNumber);
+            Assert.Equal(5, merged[0].Quantity);
+            Assert.Equal(1, merged[0].PurchasedPartOrder);
+            Assert.Equal(PurchasedPartStatusEnum.ReceivePartial, merged[0].Status);
+            Assert.Equal(2, merged[1].PurchasedPartOrder);
+            Assert.Equal(2, ((PurchasedPart)lines[0]).Quantity);
+        }
+
+        [Fact]
+        public void ACancelledLineStaysApartFromAnOpenOne()
+        {
+            ArrayList lines = new ArrayList
+            {
+                Part("A", 2, PurchasedPartStatusEnum.Open),
+                Part("A", 3, PurchasedPartStatusEnum.Cancelled),
+            };
+
+            Assert.Equal(2, PurchaseLib.CombineIdenticalPurchasedParts(lines).Count);
+        }
+
+        [Fact]
+        public void AReceiptPastTheOrderTakesOnlyWhatWasOutstanding()
+        {
+            double change = PurchaseLib.CalculateOrderedQuantity(10, 5, 6, PurchasedPartStatusEnum.Open,
+                PurchasedPartStatusEnum.Open, 12, PurchasedPartStatusEnum.Open);
+
+            Assert.Equal(-48, change);
+        }
+
+        [Fact]
+        public void ClosingAShortReceiptAsReceivedTakesTheRestOfTheOrder()
+        {
+            double change = PurchaseLib.CalculateOrderedQuantity(10, 3, 2, PurchasedPartStatusEnum.Received,
+                PurchasedPartStatusEnum.Open, 1, PurchasedPartStatusEnum.Received);
+
+            Assert.Equal(-5, change);
+        }
+    }
+}

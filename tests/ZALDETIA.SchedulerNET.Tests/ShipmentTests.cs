@@ -1,0 +1,52 @@
+using TormeVex.Scheduling;
+using Xunit;
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    public class ShipmentTests
+    {
+        private static Shipment TwoDrops()
+        {
+            Shipment shipment = new Shipment();
+            shipment.ID = 12;
+            shipment.ShipmentNumber = 4;
+            WorkOrderGroup first = new WorkOrderGroup { ID = 1, Quantity = 3 };
+            first.WorkOrders.Add(new WorkOrder { WindowCount = 4, TotalWeight = 120.5 });
+            first.WorkOrders.Add(new WorkOrder { WindowCount = 2, TotalWeight = 80 });
+            WorkOrderGroup second = new WorkOrderGroup { ID = 2, Quantity = 5 };
+            second.WorkOrders.Add(new WorkOrder { WindowCount = 6, TotalWeight = 50 });
+            shipment.WorkOrderGroups.Add(first);
+            shipment.WorkOrderGroups.Add(second);
+            return shipment;
+        }
+
+        [Fact]
+        public void TrailerLoadAndWindowCountAddUpEveryDrop()
+        {
+            Shipment shipment = TwoDrops();
+
+            shipment.SetActualTrailerCapacity();
+
+            Assert.Equal(250.5, shipment.ActualTrailerCapacity);
+            Assert.Equal(12, shipment.TotalWindowCount);
+        }
+
+        [Fact]
+        public void SerializedShipmentLoadsBackWithItsDropsAndTruck()
+        {
+            Shipment shipment = TwoDrops();
+            shipment.Name = "Monday North";
+            shipment.TruckObj = new Truck { Name = "T7" };
+
+            Shipment loaded = new Shipment();
+            loaded.LoadSerialization(shipment.GetSerialization());
+
+            Assert.Equal("Monday North", loaded.Name);
+            Assert.Equal(12, loaded.ID);
+            Assert.Equal(4, loaded.ShipmentNumber);
+            Assert.Equal(2, loaded.WorkOrderGroups.Count);
+            Assert.Equal(5, loaded.WorkOrderGroups[1].Quantity);
+            Assert.Equal("T7", loaded.TruckObj.Name);
+        }
+    }
+}

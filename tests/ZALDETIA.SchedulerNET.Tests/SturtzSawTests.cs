@@ -1,0 +1,60 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.IO;
+using System.Xml;
+using Xunit;
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    public class SturtzSawTests
+    {
+        [Fact]
+        public void TheBatchIsWrittenAsOneBarHeaderAndPieceLinePerCut()
+        {
+            DataTable parts = new DataTable();
+            foreach (string column in new[] { "AssemblySequenceID", "QuoteNumber", "Bin", "Profile", "Color", "Comment", "BarCount" })
+                parts.Columns.Add(column);
+            parts.Columns.Add("CutLength", typeof(object));
+            parts.Columns.Add("Offset", typeof(object));
+            parts.Rows.Add("5", "Q100", "7", "PR1", "WH", "c1", "1", "254", DBNull.Value);
+            parts.Rows.Add("6", "Q101", "8", "PR1", "WH", "c2", "1", "508", "1");
+            RecordingDataAccess data = new RecordingDataAccess { SawParts = parts };
+            data.SequenceIDs.AddRange(new[] { 5, 6 });
+
+            XmlDocument config = new XmlDocument();
+            config.LoadXml("<SturtzSaw><config ConvertToImperial=\"true\" /></SturtzSaw>");
+            string file = Path.Combine(Path.GetTempPath(), "sturtz-" + Guid.NewGuid().ToString("N") + ".txt");
+            SturtzSaw saw = new SturtzSaw();
+            saw.DataAccess = data;
+            saw.ConfigXML = config.DocumentElement;
+            saw.OutputFilePath1 = file;
+            try
+            {
+                Assert.True(saw.CreateOutputFile(new CreateOutputFileParameters { BatchID = 3, MachineID = 2, ViewData = new List<string>() }));
+
+                Assert.Equal("'5','6'", data.Writes[0]);
+                string[] lines = File.ReadAllText(file).Split(new[] { "\r\n" }, StringSplitOptions.RemoveEmptyEntries);
+                Assert.Equal(4, lines.Length);
+                Assert.StartsWith("KNEWBAR", lines[0]);
+                Assert.StartsWith("KQ100      PPR1  TWHN   7A  1Cc1        L  100F0", lines[1]);
+                Assert.StartsWith("KQ101      PPR1  TWHN   8A  1Cc2        L  210F0", lines[3]);
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
+
+        [Fact]
+        public void WithoutAnOutputPathNothingIsAskedOrWritten()
+        {
+            RecordingDataAccess data = new RecordingDataAccess();
+            SturtzSaw saw = new SturtzSaw();
+            saw.DataAccess = data;
+
+            Assert.False(saw.CreateOutputFile(new CreateOutputFileParameters { BatchID = 3, MachineID = 2, ViewData = new List<string>() }));
+            Assert.Empty(data.Writes);
+        }
+    }
+}
