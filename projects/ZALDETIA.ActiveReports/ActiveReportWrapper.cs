@@ -79,6 +79,11 @@ namespace ZALDETIA.ActiveReports
             }
         }
 
+        public void RunReport(bool InBackground)
+        {
+            RunReport(null, InBackground);
+        }
+
         /// <summary>
         /// Runs the report, for at most TimeoutSeconds when that is above 0. A run that times out is
         /// cancelled, and one whose expression fails stops; ExpressionErrorMessage then tells why, unless

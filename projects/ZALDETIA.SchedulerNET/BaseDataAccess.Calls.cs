@@ -72,9 +72,9 @@ namespace ZALDETIA.SchedulerNET
                 .Rows.Cast<DataRow>().Select(r => Convert.ToInt32(r[0])).ToList();
         }
 
-        public virtual DataTable GetAllPartsForMachineAndBatch(int BatchID, int MachineID)
+        public virtual List<Part> GetAllPartsForMachineAndBatch(int BatchID, int MachineID)
         {
-            return Query("GetAllPartsForMachineAndBatch", "@BatchID", BatchID, "@MachineID", MachineID);
+            return FillList<Part>(Query("GetAllPartsForMachineAndBatch", "@BatchID", BatchID, "@MachineID", MachineID));
         }
 
         public virtual DataTable GetPartsForAssemblySequenceAndMachineForSturtzSawIntegration(string AssemblySequenceIDs, int MachineID)

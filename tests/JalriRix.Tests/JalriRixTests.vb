@@ -108,4 +108,33 @@ Public Class JalriRixTests
         Assert.Equal("""Block"",""Code""" & vbLf & """1"",""G01 """"X""""""" & vbLf & """2"",""""" & vbLf, writer.ToString())
     End Sub
 
+    ''' <summary>Hands the plug-in the batch's assemblies in place of the scheduler database.</summary>
+    Private Class BatchDataAccess
+        Inherits ZALDETIA.SchedulerNET.BaseDataAccess
+        Public Asked As Integer
+
+        Public Overrides Function GetAssemblyIDsForMachineAndBatch(BatchID As Integer, MachineID As Integer, ViewData As List(Of String), ViewType As ZALDETIA.View.ViewTypes) As List(Of ZALDETIA.SchedulerNET.AssemblyBatch)
+            Asked += 1
+            Return New List(Of ZALDETIA.SchedulerNET.AssemblyBatch)
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub SawFileWithoutViewItemsAsksNothing()
+        Dim data As New BatchDataAccess
+        Dim saw As New ManawaSawSturtz With {.DataAccess = data, .OutputFilePath1 = Path.Combine(Folder, "ab12~~Saw.txt")}
+
+        Assert.False(saw.CreateOutputFile(New ZALDETIA.SchedulerNET.CreateOutputFileParameters With {.BatchID = 7, .MachineID = 12, .ViewData = New List(Of String)}))
+        Assert.Equal(0, data.Asked)
+    End Sub
+
+    <Fact>
+    Public Sub SawFileFailsThroughTheConnectionWhenMilenixCannotBeReached()
+        Dim data As New BatchDataAccess
+        Dim saw As New ManawaSawSturtz With {.DataAccess = data, .OutputFilePath1 = Path.Combine(Folder, "ab12~~Saw.txt")}
+
+        Assert.ThrowsAny(Of System.Data.SqlClient.SqlException)(Function() saw.CreateOutputFile(New ZALDETIA.SchedulerNET.CreateOutputFileParameters With {.BatchID = 7, .MachineID = 12, .ViewData = New List(Of String) From {"5"}}))
+        Assert.Equal(1, data.Asked)
+    End Sub
+
 End Class

@@ -15,6 +15,8 @@ namespace ZALDETIA.SchedulerNET.Tests
         public List<string> Writes = new List<string>();
         public List<int> SequenceIDs = new List<int>();
         public DataTable SawParts;
+        public List<PartOptimization> Optimizations = new List<PartOptimization>();
+        public Dictionary<int, string> CutLengths = new Dictionary<int, string>();
 
         /// <summary>A data access initialized with a configuration read from an encrypted file holding the given settings.</summary>
         public static RecordingDataAccess Configured(string settings)
@@ -49,6 +51,16 @@ namespace ZALDETIA.SchedulerNET.Tests
         {
             Writes.Add(AssemblySequenceIDs);
             return SawParts;
+        }
+
+        public override List<PartOptimization> GetAllPartOptimization()
+        {
+            return Optimizations;
+        }
+
+        public override List<Instruction> GetAllPartInstructions(int PartID)
+        {
+            return new List<Instruction> { new Instruction { Name = "CutLength", Value = CutLengths[PartID] } };
         }
     }
 }

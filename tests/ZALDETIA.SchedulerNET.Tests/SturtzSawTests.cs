@@ -56,5 +56,28 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.False(saw.CreateOutputFile(new CreateOutputFileParameters { BatchID = 3, MachineID = 2, ViewData = new List<string>() }));
             Assert.Empty(data.Writes);
         }
+
+        [Fact]
+        public void OptimizedCutListPutsTheLongestPartsFirstAndFillsBarsBeforeOpeningAnother()
+        {
+            RecordingDataAccess data = new RecordingDataAccess();
+            data.Optimizations.Add(new PartOptimization { PartNumber = "P1", FixtureGroup = "F1", Length = 100 });
+            List<Part> parts = new List<Part>();
+            string[] lengths = { "60", "40", "30" };
+            for (int i = 0; i < lengths.Length; i++)
+            {
+                parts.Add(new Part { PartID = i + 1, Code = "p1 ", WorkOrderNumber = "WO" + i });
+                data.CutLengths[i + 1] = lengths[i];
+            }
+
+            XmlDocument xml = new XmlDocument();
+            xml.LoadXml(MachineIntegrationHelper.GetOptimizedXML(data, parts, null));
+
+            Assert.Equal("F1", xml.SelectSingleNode("/FixtureGroups/FixtureGroup/Name").InnerText);
+            XmlNodeList bars = xml.SelectNodes("//MaterialCut");
+            Assert.Equal(2, bars.Count);
+            Assert.Equal(2, bars[0].SelectNodes("CutParts/*").Count);
+            Assert.Equal(1, bars[1].SelectNodes("CutParts/*").Count);
+        }
     }
 }
