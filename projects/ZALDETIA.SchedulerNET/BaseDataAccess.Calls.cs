@@ -118,6 +118,16 @@ namespace ZALDETIA.SchedulerNET
         #endregion
 
         #region Views and links
+        /// <summary>The customer's view field customizer the configuration names (loaded from the application folder), else the plain one.</summary>
+        public virtual ViewFieldCustomizer GetViewFieldCustomizer()
+        {
+            SchedulerConfiguration config = SchedulerConfiguration;
+            if (string.IsNullOrEmpty(config.ViewFieldCustomizerAssembly) || string.IsNullOrEmpty(config.ViewFieldCustomizerClass))
+                return new ViewFieldCustomizer();
+            System.Reflection.Assembly assembly = System.Reflection.Assembly.LoadFrom(config.ApplicationPath + config.ViewFieldCustomizerAssembly + ".dll");
+            return (ViewFieldCustomizer)assembly.CreateInstance(config.ViewFieldCustomizerClass, true);
+        }
+
         public virtual IView GetView(string ViewID)
         {
             DataTable table = Query("GetView", "@ViewID", ViewID);

@@ -24,6 +24,11 @@ namespace ZALDETIA.View
         public int ScheduleID { get; set; }
         public int FieldIndexInView { get; set; }
 
+        /// <summary>For a customer's own field: its table and the key column joining it to ForeignKeyTable.</summary>
+        public string CustomTableName { get; set; } = string.Empty;
+        public ViewFieldDBTable CustomForeignKeyTable { get; set; }
+        public string CustomForeignKeyColumnName { get; set; } = string.Empty;
+
         /// <summary>The filter clauses of the column (e.g. " = 'A'"), joined by FilterOperand.</summary>
         public List<string> Filters { get; set; } = new List<string>();
         public FilterOperands FilterOperand { get; set; }
