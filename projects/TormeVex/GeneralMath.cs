@@ -36,5 +36,24 @@ namespace TormeVex
                 return 0f;
             return whole < 0f ? whole - numerator / denominator : whole + numerator / denominator;
         }
+
+        /// <summary>
+        /// "(###)###-####" from the first ten characters of a number that includes its area code;
+        /// a shorter number is kept as it is and null gives "".
+        /// </summary>
+        public static string FormatPhoneNumber(string PhoneNumber)
+        {
+            if (PhoneNumber == null)
+                return "";
+            if (PhoneNumber.Length < 10)
+                return PhoneNumber;
+            return "(" + PhoneNumber.Substring(0, 3) + ")" + PhoneNumber.Substring(3, 3) + "-" + PhoneNumber.Substring(6, 4);
+        }
+
+        /// <summary>The amount as currency text in the current culture (e.g. "$1,234.50").</summary>
+        public static string FormatCurrencyValue(double Value)
+        {
+            return Value.ToString("C");
+        }
     }
 }

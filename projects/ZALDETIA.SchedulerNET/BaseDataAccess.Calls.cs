@@ -72,6 +72,12 @@ namespace ZALDETIA.SchedulerNET
                 .Rows.Cast<DataRow>().Select(r => Convert.ToInt32(r[0])).ToList();
         }
 
+        /// <summary>The line item's picture at the given size, as the text the report files carry.</summary>
+        public virtual string GetImageForWorkOrder(Guid LineItemID, int Width, int Height)
+        {
+            return Convert.ToString(Scalar("GetImageForWorkOrder", "@LineItemID", LineItemID, "@Width", Width, "@Height", Height));
+        }
+
         public virtual List<Part> GetAllPartsForMachineAndBatch(int BatchID, int MachineID)
         {
             return FillList<Part>(Query("GetAllPartsForMachineAndBatch", "@BatchID", BatchID, "@MachineID", MachineID));
