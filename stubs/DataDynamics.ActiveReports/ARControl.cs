@@ -55,11 +55,3 @@ namespace DataDynamics.ActiveReports
         public Color BackColor { get; set; } = Color.Transparent;
     }
 }
-
-namespace DataDynamics.ActiveReports
-{
-    /// <summary>The report's detail band, printed once per data row.</summary>
-    public class Detail : Section
-    {
-    }
-}
