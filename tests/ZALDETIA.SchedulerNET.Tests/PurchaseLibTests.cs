@@ -1,4 +1,6 @@
+using System;
 using System.Collections;
+using System.Data;
 using System.Collections.Generic;
 using TormeVex.Scheduling;
 using Xunit;
@@ -69,6 +71,32 @@ namespace ZALDETIA.SchedulerNET.Tests
                 PurchasedPartStatusEnum.Open, 1, PurchasedPartStatusEnum.Received);
 
             Assert.Equal(-5, change);
+        }
+
+        [Fact]
+        public void AReceivedChangeIsFoldedIntoTheLotsRowAndANewLotGetsARow()
+        {
+            DataSet data = new DataSet();
+            DataTable table = data.Tables.Add("PurchaseLots");
+            table.Columns.Add("ID", typeof(int));
+            foreach (string column in new[] { "ItemID", "PurchaseOrderID" })
+                table.Columns.Add(column, typeof(string));
+            foreach (string column in new[] { "ReceivedQty", "ReceivedCost", "CurrentOnHandQty", "CurrentAvgCost", "NewAvgCost", "LandedCost" })
+                table.Columns.Add(column, typeof(double));
+            table.Columns.Add("DateTimeReceived", typeof(DateTime));
+            table.Columns.Add("PurchasedPartsGroupsID", typeof(int));
+            table.Rows.Add(7, "I1", "PO1", 5.0, 2.0, 10.0, 1.5, 1.6, 0.0, DateTime.Today, 3);
+            PurchaseLotList lots = new PurchaseLotList();
+            lots.PurchaseLotsData = data;
+
+            lots.FilteredList("I1", 3)[0].ReceivedQuantityChange = 3;
+            lots.Create("PO1", "I2", 4, DateTime.Today);
+            lots.SyncListAndDataSet();
+
+            Assert.Equal(8.0, table.Rows[0]["ReceivedQty"]);
+            Assert.Equal(2, table.Rows.Count);
+            Assert.Equal("I2", table.Rows[1]["ItemID"]);
+            Assert.Equal(DBNull.Value, table.Rows[1]["ID"]);
         }
     }
 }

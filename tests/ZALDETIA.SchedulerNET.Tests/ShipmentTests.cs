@@ -21,7 +21,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
-        public void TrailerLoadAndWindowCountAddUpEveryDrop()
+        public void TrailerLoadAndWindowCountAddUpEveryDropAndOnlyAPositiveCapacityLimitsTheLoad()
         {
             Shipment shipment = TwoDrops();
 
@@ -29,6 +29,9 @@ namespace ZALDETIA.SchedulerNET.Tests
 
             Assert.Equal(250.5, shipment.ActualTrailerCapacity);
             Assert.Equal(12, shipment.TotalWindowCount);
+            Assert.False(shipment.OverCapacity);
+            shipment.TrailerCapacity = 200;
+            Assert.True(shipment.OverCapacity);
         }
 
         [Fact]
