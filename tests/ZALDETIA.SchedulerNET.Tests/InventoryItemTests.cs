@@ -1,0 +1,29 @@
+using Xunit;
+using ZALDETIA.InventoryManager;
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    public class InventoryItemTests
+    {
+        [Fact]
+        public void SuggestedPurchaseCoversTheReorderPointLessWhatIsFreeAndOrdered()
+        {
+            InventoryItem item = new InventoryItem { ReorderPoint = 50, OnHandQuantity = 40, CommittedQuantity = 10, WIPQuantity = 5, OrderedQuantity = 8 };
+
+            Assert.Equal(17, item.GetSuggestedPurchaseQuantity(false, false));
+            item.OnHandQuantity = 100;
+            Assert.Equal(0, item.GetSuggestedPurchaseQuantity(false, false));
+        }
+
+        [Fact]
+        public void VendorLimitsRaiseToTheMinimumAndRoundUpToTheMultipleBelowTheMaximum()
+        {
+            InventoryItem item = new InventoryItem { MinimumReorderQuantity = 10, MaximumOrderQuantity = 40, FixedReorderPoint = 12 };
+
+            Assert.Equal(24, item.AdjustSuggestedPurchaseQuantityForVendorRestrictions(23));
+            Assert.Equal(12, item.AdjustSuggestedPurchaseQuantityForVendorRestrictions(5));
+            item.MaximumOrderQuantity = 30;
+            Assert.Equal(24, item.AdjustSuggestedPurchaseQuantityForVendorRestrictions(25));
+        }
+    }
+}
