@@ -72,6 +72,23 @@ namespace ZALDETIA.SchedulerNET
                 .Rows.Cast<DataRow>().Select(r => Convert.ToInt32(r[0])).ToList();
         }
 
+        /// <summary>The bill of materials XML stored for the line item; "" when none is stored.</summary>
+        public virtual string GetBOMForLineItem(string LineItemID)
+        {
+            return Convert.ToString(Scalar("GetBOMForLineItem", "@LineItemID", LineItemID));
+        }
+
+        public string GetBOMForLineItem(Guid LineItemID)
+        {
+            return GetBOMForLineItem(LineItemID.ToString());
+        }
+
+        /// <summary>Stores the bill of materials XML the configurator gave for the line item.</summary>
+        public virtual void SaveBOMXml(string LineItemID, string BOMXml)
+        {
+            Execute("SaveBOMXml", "@LineItemID", LineItemID, "@BOMXml", BOMXml);
+        }
+
         /// <summary>The line item's picture at the given size, as the text the report files carry.</summary>
         public virtual string GetImageForWorkOrder(Guid LineItemID, int Width, int Height)
         {

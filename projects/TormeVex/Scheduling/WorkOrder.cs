@@ -18,7 +18,7 @@ namespace TormeVex.Scheduling
         public WorkOrder()
         {
             BOM = new BOMItemList();
-            GlassBOM = new BOMItemList();
+            GlassBOM = new ArrayList();
             MBOM = new List<MBOMItem>();
             PurchaseItems = new PurchaseItemList();
             Assemblies = new ArrayList();
@@ -160,7 +160,7 @@ namespace TormeVex.Scheduling
         [Serialization(false)]
         public BOMItemList BOM { get; set; }
         [Serialization(false)]
-        public BOMItemList GlassBOM { get; set; }
+        public ArrayList GlassBOM { get; set; }
         [Serialization(false)]
         public List<MBOMItem> MBOM { get; set; }
         [Serialization(false)]
@@ -188,8 +188,7 @@ namespace TormeVex.Scheduling
             WorkOrder clone = (WorkOrder)MemberwiseClone();
             clone.BOM = new BOMItemList();
             clone.BOM.AddRange(BOM);
-            clone.GlassBOM = new BOMItemList();
-            clone.GlassBOM.AddRange(GlassBOM);
+            clone.GlassBOM = new ArrayList(GlassBOM);
             clone.MBOM = new List<MBOMItem>(MBOM);
             clone.PurchaseItems = new PurchaseItemList();
             clone.PurchaseItems.AddRange(PurchaseItems);
