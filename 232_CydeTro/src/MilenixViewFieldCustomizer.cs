@@ -8,7 +8,6 @@ using System.Windows.Forms;
 using System.Xml;
 using TormeVex;
 using EnumHelpers = TormeVex.CustomAttributes.EnumHelpers;
-using TormeVex.Data;
 using TormeVex.Security;
 using ZALDETIA.View;
 
