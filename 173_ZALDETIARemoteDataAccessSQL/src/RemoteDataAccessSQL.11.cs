@@ -2,17 +2,11 @@ using System;
 using System.Data.SqlClient;
 using System.Data;
 using System.Windows.Forms;
-using TormeVex.Drawing.FloorPlan;
 using TormeVex.Quotation;
-using TormeVex.Utility;
-using TormeVex.User;
 using TormeVex.Security;
-using TormeVex.Drawing;
-using TormeVex.Database;
 using TormeVex.Scheduling;
 using TormeVex;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.WebCommon;
 using WeltaRia.WebCommon;
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -14,28 +14,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
     using ZALDETIA.ApplicationConfiguration;
     using TormeVex;
-    using TormeVex.Calendar;
-    using TormeVex.ClientToResources;
-    using TormeVex.FileAndFolder;
+    using ParadigmPlus = WeltaRia;
     using TormeVex.NameValue;
     using TormeVex.Preferences;
-    using TormeVex.Publishing;
-    using TormeVex.Query;
     using TormeVex.Security;
-    using TormeVex.SerializableClasses;
-    using TormeVex.ShipEntries;
-    using TormeVex.Tooling.Calculator;
     using ZALDETIA.IDataAccess;
-    using WeltaRia.Configurator.Globals;
-    using WeltaRia.Contents.Ciklet.ConfiguratorModel;
     using WeltaRia.WebCommon;
-    using ZALDETIA.UnitConfigurationDataAccess.DataManagement;
-    using ZALDETIA.UnitConfigurationDataAccess.UnitTemplate;
-    using ZALDETIA.WebServicesCommon;
 
-    using IStockUnitDataAccess;
 
-    using ListValueItem = TormeVex.ListTable.ListValueItem;
 
     using Point = System.Drawing.Point;
 

@@ -3,13 +3,9 @@ using System.Data.SqlClient;
 using System.Data;
 using System.Web.Security;
 
-using TormeVex.Logging;
 using TormeVex.Security;
-using TormeVex.SMTP;
-using TormeVex.Extensions;
 using TormeVex.Preferences;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.ResourceSchedulingDataAccess;
 using WeltaRia.WebCommon;
 using System.Collections.Concurrent;
 

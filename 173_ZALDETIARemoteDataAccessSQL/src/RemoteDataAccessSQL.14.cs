@@ -4,7 +4,6 @@ using System.Data;
 using System.Data.SqlClient;
 using TormeVex;
 using TormeVex.Preferences;
-using TormeVex.Utility;
 using TormeVex.NameValue;
 
 

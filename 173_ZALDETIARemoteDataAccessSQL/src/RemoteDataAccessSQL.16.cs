@@ -7,16 +7,12 @@ using System.Text;
 using System.Linq;
 
 using TormeVex;
-using TormeVex.Configuration;
 using TormeVex.NameValue;
 using TormeVex.Quotation;
 using TormeVex.Preferences;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.IDataAccess.Tables;
 using WeltaRia;
-using ZALDETIA.Utility.Logging;
 
-using Snap = ZALDETIA.UnitConfigurationDataAccess.IConfiguratorSnapDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -10,14 +10,7 @@ using System.Runtime.Caching;
 using System.Collections.Concurrent;
 
 using TormeVex;
-using TormeVex.ApplicationLocking;
-using TormeVex.ApplicationLocking.ProcessLocks;
-using TormeVex.WCF;
-using TormeVex.LogicLayer;
-using ZALDETIA.WebServicesCommon;
 using ZALDETIA.UpdatePKBusinessLogic;
-using ZALDETIA.LogUtility;
-using ZALDETIA.CalendarExtention;
 using Microsoft.Win32;
 using System.Linq;
 

@@ -7,7 +7,6 @@ using System.Text;
 using System.Linq;
 using TormeVex;
 using System.Data.SqlTypes;
-using ZALDETIA.Common;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

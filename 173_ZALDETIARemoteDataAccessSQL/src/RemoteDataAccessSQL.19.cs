@@ -15,14 +15,8 @@ using TormeVex.Quotation;
 using System.Net.Http;
 using System.Data.Common;
 using System.Text;
-using LogUtility;
-using ZALDETIA.ApplicationConfiguration.Integration;
-using MindFusion.Common;
-using MindFusion.Common.Collections;
 using TormeVex.Security;
-using TormeVex.SchedulingInfo;
 using System.Windows;
-using TormeVex.BusinessObjects;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

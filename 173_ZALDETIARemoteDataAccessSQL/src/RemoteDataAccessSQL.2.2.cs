@@ -10,11 +10,8 @@ using System.Security.AccessControl;
 using System.Data.SqlClient;
 using Newtonsoft.Json;
 
-using StockUnitDataAccess;
 using TormeVex;
 using TormeVex.Quotation;
-using ApplicationConfiguration;
-using LogUtility;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -5,34 +5,13 @@ using System.Data;
 using System.Data.Common;
 using System.Data.SqlClient;
 
-using WebServicesCommon;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.UnitConfigurationDataAccess;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.LogUtility;
 using TormeVex;
-using TormeVex.BillOfMaterial.Diagram;
-using TormeVex.CalculationLayer;
 using TormeVex.NameValue;
-using TormeVex.Users;
-using TormeVex.Clients;
-using TormeVex.Order;
-using TormeVex.Order.Glass;
 using TormeVex.Quotation;
-using TormeVex.Quotation.GlassPackages;
-using TormeVex.Quotation.GlassSQFootagePrices;
-using TormeVex.QuotationSearch;
-using TormeVex.QuotationSystem;
-using TormeVex.RemoteDataAccess;
-using TormeVex.Reporting;
-using TormeVex.CostSheet;
 
-using CostSheetData = TormeVex.CostSheet.CostSheetData;
-using UnitPricingData = TormeVex.UnitPricingData;
 using ZALDETIA.StockUnitDataAccess;
-using TormeVex.Order.Interfaces;
-using TormeVex.Quotation.ProductSpecificItems;
-using TormeVex.Orders.Machines;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
 using TormeVex;
-using ZALDETIA.RemoteDataAccess.Common;
 using TormeVex.Brands;
 using System.Web.Caching;
 using System.Text;

@@ -5,12 +5,9 @@ using System.Data.SqlClient;
 using Microsoft.SqlServer.Server;
 using System.Text;
 
-using WeltaRia.Cache;
 
-using UserData = WeltaRia.WebCommon.UserData;
 using UserDataMgt = WeltaRia.WebCommon.UserDataMgt;
 using UserDataMgtList = WeltaRia.WebCommon.UserDataMgtList;
-using GetAccountAccess = WeltaRia.WebCommon.GetAccountAccess;
 using TwoStepCompanyMarkupTypes = WeltaRia.WebCommon.TwoStepCompanyMarkupTypes;
 
 namespace ZALDETIA.RemoteDataAccessSQL

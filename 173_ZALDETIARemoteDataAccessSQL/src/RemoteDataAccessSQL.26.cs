@@ -7,47 +7,15 @@ using System.Data;
 using System.Data.SqlClient;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.User;
-using ZALDETIA.LogUtility;
 using ZALDETIA.ApplicationConfiguration;
 using TormeVex;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.UnitConfigurationDataAccess;
 using System.Windows.Forms;
-using BaseCampIntegrationLibrary;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {
-  public class RemoteDataAccessSQL : ARemoteDataAccessSQL
+  public partial class RemoteDataAccessSQL : ARemoteDataAccessSQL
   {
-    /// <summary>
-    /// This timeout is applied to most commands here, but not to every command in this class.
-    /// </summary>
-    private const int CommandTimeOut = 90; //In seconds
-    /// <summary>
-    /// This is the upper bound for the ExtraField column number accepted by GetClientExtraField.
-    /// </summary>
-    private const int NumberOfExtraFields = 25;  //number of extra fields 
-    private Guid gUserID;
-    private Guid gMachineID;
-    private SKURemoteDataAccessSQL m_oSKUDataAccess;
-    private bool m_bRunningFromApplication;
-    private object m_oLockObject;
-
-    private string sDataBaseLocation
-    {
-      get {
-        string resultStr;
-        // The connection string is resolved on every access by the configured soft identifier plus
-        // ".PPlusDatabase". It throws ConfigurationErrorsException when the entry is missing.
-        if (!ConnectionStringFactory.TryGetConnectionStringBySoftIdentifier(
-          ZALDETIAConfiguration.SoftIdentifier + ".PPlusDatabase",
-          out resultStr))
-          throw new ConfigurationErrorsException("SoftwareConfiguration.PPlusDatabase is not initialized.");
-        else
-          return resultStr;
-      }
-    }
-
     #region "Markup Settings"
 
     public override void GetSystemMarginSettings(out double dMinPct, out double dMaxPct, out double dMinAmt, out double dMaxAmt)

@@ -1,14 +1,12 @@
 using System;
 using System.Data.SqlClient;
 using TormeVex;
-using TormeVex.Files;
 using TormeVex.NameValue;
 using TormeVex.Quotation;
 using WeltaRia;
 using ZALDETIA.RemoteDataAccess;
 using System.Collections.Generic;
 using System.Data;
-using ApplicationConfigurationClassLibrary.Controller;
 using ZALDETIA.IDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -11,7 +11,6 @@ using TormeVex;
 using ZALDETIA.IDataAccess;
 using TormeVex.NameValue;
 
-using ZALDETIA.LogUtility;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {
@@ -19,26 +18,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
     {
         #region Class member declarations
 
-        //these can only be change in the constructor
-        string sDataBaseLocation { get; }
-        
-        /// <summary>
-        /// This is the timeout in seconds for commands that set it. Commands that don't set it use
-        /// the provider's default.
-        /// </summary>
-        const int CommandTimeOut = 90;
-        /// <summary>
-        /// This is the count of ExtraFieldN columns on Clients, read by the client loaders.
-        /// </summary>
-        private const int NumberOfExtraFields = 25;
-
-        private object m_oLockObject;
-
         #endregion //Class member declarations
 
         #region Properties
 
-        public override Guid UserID { get; set; }
 
         #endregion
 

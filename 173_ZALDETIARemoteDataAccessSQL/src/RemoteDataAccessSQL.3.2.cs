@@ -12,10 +12,6 @@ using System.Windows.Forms;
 using System.Web;
 using System.Runtime.CompilerServices;
    
-using LogUtility;
-using ApplicationConfiguration;
-using MindFusion.Common;
-using WebServicesCommon;
 using TormeVex;
 
 

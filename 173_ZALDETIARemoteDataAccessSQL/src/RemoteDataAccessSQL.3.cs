@@ -8,48 +8,20 @@ using System.Transactions;
 using System.Windows.Forms;
 using System.Data.Odbc;
 
-using ZALDETIA.Calendar;
-using ZALDETIA.AccessRights;
 using ZALDETIA.ApplicationConfiguration;
 using TormeVex.Quotation;
-using TormeVex.QuoteSearch;
-using ZALDETIA.ConfigServer;
-using ZALDETIA.Development;
-using ZALDETIA.File;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.IDataAccess.QuoteSearch;
-using ZALDETIA.Job;
-using ZALDETIA.LogUtility;
 using WeltaRia.WebCommon;
-using ZALDETIA.IStockUnitDataAccess;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.UnitConfigurationDataAccess;
-using StockUnitNameAndID = ZALDETIA.IStockUnitDataAccess.StockUnitNameAndID;
-using ZALDETIA.ResourceSchedulingDataAccess;
-using ZALDETIA.ResourceSchedulingClassLibrary;
-using ZALDETIA.Shipping;
-using ZALDETIA.Server.UpdatePKBusinessLogic;
-using ZALDETIA.Services.BaseCampIntegrationLibrary.BaseCampDataAccess;
-using ZALDETIA.Services.BaseCampIntegrationLibrary.BaseCampLineItemReportGenerator;
 using ZALDETIA.User;
-using ZALDETIA.Vendor;
-using ZALDETIA.Security;
 
-using TormeVex.Quote;
 
-using UOMConversion = TormeVex.Quotation.UOMInfo;
-using UOMConversionType = TormeVex.Quotation.UOMInfo.UOMConversionType;
 using System.Windows.Forms.VisualStyles;
 using System.Runtime.Caching;
 using System.Web.UI.WebControls;
-using TormeVex.SystemAdministration;
-using TormeVex.PKFile;
 using TormeVex.DealerVendor;
 using TormeVex.Brands;
-using TormeVex.QuotePDF;
-using ZALDETIA.IDataAccess.WSExceptionLogging;
 using TormeVex;
-using ZALDETIA.WebServicesCommon;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {	

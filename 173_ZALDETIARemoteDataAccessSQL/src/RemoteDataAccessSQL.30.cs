@@ -8,21 +8,9 @@ using System.Data;
 
 
 using TormeVex;
-using ZALDETIA.Logging;
 using TormeVex.Quotation;
-using TormeVex.Version2;
-using ZALDETIA.UtilityCore;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.Common;
-using ZALDETIA.DocumentServicesClassLibrary;
-using TormeVex.QuoteVerification;
-using LogUtility;
-using TormeVex.Reporting;
-using TormeVex.ProductData;
-using TormeVex.JobCosting;
-using TormeVex.Asset;
-using TormeVex.BaseCamp;
 using TormeVex.Scheduling;
 
 

@@ -2,19 +2,11 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using TormeVex;
-using TormeVex.Calendar;
 using TormeVex.Quotation;
-using TormeVex.Weather;
-using ZALDETIA.DataAccess;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.ResourceScheduling;
-using ZALDETIA.ResourceSchedulingDataAccess;
-using ZALDETIA.UserDataAccess;
 using System.Data.Common;
-using UpdatePKBusinessLogic;
 using System.Linq;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.IStockUnitDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -1,23 +1,10 @@
-using TormeVex.Administration;
 using TormeVex.Quotation;
 using ZALDETIA.IDataAccess;
 using System;
 using System.Data;
 using System.Data.SqlClient;
 using System.Xml.Serialization;
-using CommonLibrary.IDataAccess;
-using TormeVex.Customers;
-using ComponentWorx.IDataAccess;
-using StockUnit.IDataAccess;
-using StockUnitDataAccess;
-using TormeVex.Location;
 using TormeVex.StockUnits;
-using TormeVex.SharedAppliance;
-using CommonLibrary.ApplicationConfiguration;
-using CommonLibrary.Architecture;
-using CommonLibrary.IntegrationTransactions;
-using CommonLibrary.Scheduling;
-using TormeVex.Integration;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -5,8 +5,6 @@ using System.Collections.Generic;
 using System.Text;
 
 using TormeVex;
-using TormeVex.ApplicationConfiguration;
-using TormeVex.AdvancedSearch;
 using TormeVex.Quotation;
 using TormeVex.Scheduling;
 using ZALDETIA.IDataAccess;

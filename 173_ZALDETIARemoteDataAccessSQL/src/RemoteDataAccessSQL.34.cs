@@ -3,14 +3,11 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Linq;
 using TormeVex;
-using TormeVex.Document;
 using TormeVex.NameValue;
-using TormeVex.Print;
 using TormeVex.Quotation;
 using TormeVex.Security;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.WebServicesCommon.Webpos;
 using System.Security.Cryptography;
 using System.Data.SqlTypes;
 

@@ -8,18 +8,11 @@ using System.Runtime.Caching;
 using System.Text;
 using System.Xml.Serialization;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.Calendar;
 using TormeVex;
 using TormeVex.Quotation;
 using TormeVex.Scheduling;
 using TormeVex.SeparationMode;
-using ZALDETIA.LogUtility;
 using System.Reflection;
-using CommonLibrary.Common;
-using CommonLibrary.DataTableUtilities;
-using ApplicationConfiguration;
-using UpdatePKBusinessLogic;
-using UpdatePKBusinessLogic.WCCIUpdateAgent;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

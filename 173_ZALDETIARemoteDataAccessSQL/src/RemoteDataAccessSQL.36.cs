@@ -5,11 +5,9 @@ using System.Xml.Schema;
 using System.Data;
 using System.Data.SqlClient;
 
-using ZALDETIA.Calendar;
 using WeltaRia.WebCommon;
 using TormeVex;
 using TormeVex.Brands;
-using ZALDETIA.UnitConfigurationDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

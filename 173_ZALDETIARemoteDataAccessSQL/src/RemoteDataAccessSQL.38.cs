@@ -8,20 +8,11 @@ using System.Transactions;
 using ZALDETIA.ApplicationConfiguration;
 using TormeVex;
 using TormeVex.Quotation;
-using ZALDETIA.DataAccess;
 using System.Web;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.UpdatepkBusinessLogic.Quote;
-using ZALDETIA.ModelU;
-using BaseCampIntegrationLibrary;
 using Newtonsoft.Json;
-using TormeVex.Utility;
-using UnitConfigurationDataAccess;
-using ZALDETIA.LogUtility;
-using StockUnitDataAccess;
 using System.Windows.Forms;
 
-using selectNewSQLOrFilesystemResult = ZALDETIA.UpdatepkBusinessLogic.Quote.HistoryGetHandler.selectNewSQLOrFilesystemResult;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -3,15 +3,8 @@ using System.Data;
 using System.Data.SqlClient;
 
 using TormeVex;
-using TormeVex.Calendar;
-using TormeVex.Logging;
-using TormeVex.Logging.Messages;
-using TormeVex.Logging.WatchedExceptions;
-using TormeVex.Logging.WatchedExceptions.Exceptions;
 using TormeVex.Quotation;
-using ZALDETIA.ResourceSchedulingAR;
 using Microsoft.VisualBasic;
-using ZALDETIA.BaseCampIntegration;
 
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -8,20 +8,11 @@ using System.Text;
 
 using TormeVex;
 using ZALDETIA.IDataAccess;
-using TormeVex.Numbering;
 using TormeVex.NameValue;
-using TormeVex.Products;
 using TormeVex.Quotation;
-using TormeVex.InternetOrder;
 using System.IO.Compression;
 
 
-using CommonLibrary.Products.ProductLines;
-using TormeVex.Products.ProductLines;
-using Question = TormeVex.InternetOrder.Question;
-using QuestionType = TormeVex.InternetOrder.QuestionType;
-using TormeVex.Responses;
-using MindFusion.Common;
 using Newtonsoft.Json;
 using System.Security.Policy;
 using System.Linq;

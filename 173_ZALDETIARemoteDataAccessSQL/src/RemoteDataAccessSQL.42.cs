@@ -7,16 +7,11 @@ using System.Windows.Forms;
 using System.Data.SqlClient;
 using System.Data.OleDb;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.Unified;
-using ZALDETIA.PostBeta;
 
-using ZALDETIA.StockUnit;
-using ZaldetiaResourceScheduling;
 
 using TormeVex;
 using WeltaRia;
 
-using CommonLibrary;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -5,8 +5,6 @@ using System.Data.SqlClient;
 using System.Linq;
 using TormeVex;
 using TormeVex.Quotation;
-using LogUtility;
-using UpdatePKBusinessLogic;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

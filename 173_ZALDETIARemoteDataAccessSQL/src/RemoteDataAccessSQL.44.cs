@@ -4,12 +4,9 @@ using System.Data;
 using System.Collections.Generic;
 using System.Web;
 
-using ZALDETIA.Utility.LogUtility;
 using TormeVex;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.DataCommon;
 using ZALDETIA.UpdatePKBusinessLogic;
-using ZALDETIA.UnitConfigurationDataAccess;
 using ZALDETIA.StockUnitDataAccess;
 using ZALDETIA.ApplicationConfiguration;
 

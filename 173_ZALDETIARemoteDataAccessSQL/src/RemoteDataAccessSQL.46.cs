@@ -8,7 +8,6 @@ using TormeVex;
 using TormeVex.Quotation;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.ResourceSchedulingDataAccess;
 using ZALDETIA.StockUnitDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -1,31 +1,7 @@
 using TormeVex;
-using TormeVex.ApplicationConfiguration;
-using TormeVex.Assortments;
-using TormeVex.Attachment;
-using TormeVex.Backloader;
-using TormeVex.Calendar;
-using TormeVex.FinancialInformation;
-using TormeVex.IncentiveCommissionEngine;
-using TormeVex.ItemMaster;
-using TormeVex.LoggingUtility;
-using TormeVex.Navigation;
-using TormeVex.Navigation.NavTreePages;
-using ZALDETIA.PackageWorkflow.Tran;
 using TormeVex.Quotation;
-using TormeVex.RoomInformation;
-using TormeVex.Sequel;
-using TormeVex.Swatching;
-using TormeVex.Validation;
-using TormeVex.Validation.Rules.Interfaces;
-using TormeVex.WebService;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.LogUtility;
-using ZALDETIA.MultiUnit;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using ZALDETIA.UpdatePKBusinessLogic;
-using ZALDETIA.WorkFlowQueue;
-using ZALDETIA.WorkFlowQueue.ViewChangeOrder;
-using UnitConfigurationDataAccess;
 
 using Newtonsoft.Json;
 
@@ -39,31 +15,10 @@ using System.Transactions;
 using System.Web;
 using System.Windows.Forms;
 
-using TormeVex.Callisto;
-using TormeVex.Cohort;
-using TormeVex.Tracking;
-using ZALDETIA.BaseCampIntegrationLibrary;
 using System.Reflection.Emit;
 
-using StockUnitDataAccess;
-using ZALDETIA.IStockUnitDataAccess;
-using TormeVex.Data;
-using ZALDETIA.Calendar.Business.SalesRep;
-using ZALDETIA.Data.MS.SQL;
-using WDInterface;
-using ZALDETIA.Calendar.Business;
-using ZALDETIA.Calendar.DataAccess.SQL;
-using ZALDETIA.Calendar.DataAccess;
-using ProductWorkflow;
-using ZALDETIA.Calendar.DataAccess.SQL.SDK;
-using TormeVex.Application;
-using ZALDETIA.DataAccess.MS.SQL;
-using ZALDETIA.SellableItems.ClassLibrary;
-using ZALDETIA.Package.ClassLibrary;
 using System.Net.Http;
 using System.Runtime.CompilerServices;
-using ZALDETIA.OptimizationProcess.Classes;
-using TormeVex.DataObjects;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

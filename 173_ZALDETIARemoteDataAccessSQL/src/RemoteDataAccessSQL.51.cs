@@ -8,9 +8,6 @@ using System.Data.SqlClient;
 
 using ZALDETIA.IDataAccess;
 using TormeVex;
-using ApplicationConfiguration;
-using ZALDETIA.Sage.ERPPC;
-using MindFusion.Common;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

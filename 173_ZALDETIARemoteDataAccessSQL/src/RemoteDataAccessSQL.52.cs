@@ -7,14 +7,9 @@ using System.Text;
 using System.Linq;
 
 using TormeVex;
-using TormeVex.Extensions;
-using ZALDETIA.LogUtility;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using WeltaRia;
-using ZALDETIA.ResourceSchedulingDataAccess;
 
-using AWTSUtility = ZALDETIA.LogUtility.AWTSUtility;
 using TormeVex.Quotation;
 
 

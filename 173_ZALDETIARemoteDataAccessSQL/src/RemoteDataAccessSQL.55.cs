@@ -6,11 +6,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
     using System.Text.RegularExpressions;
     using System.Windows.Forms;
     
-    using ZALDETIA.WebServicesCommon;
     using TormeVex;
-    using ZALDETIA.UnitConfigurationDataAccess;
-    using ZALDETIA.ResourceSchedulingDataAccess;
-    using TormeVex.Resources;
     using Newtonsoft.Json;
     
 

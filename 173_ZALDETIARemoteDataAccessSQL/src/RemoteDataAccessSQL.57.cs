@@ -13,12 +13,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
     using System.Xml.XPath;
     using System.Xml.Serialization;
 
-    using ZALDETIA.AssetTagAnalyzer;
     using TormeVex;
-    using ZALDETIA.RESTData;
-    using ZALDETIA.LogUtility;
-    using ZALDETIA.AuditLog;
-    using ZALDETIA.ClientDataAccess;
     using ZALDETIA.IDataAccess;
 
     #endregion

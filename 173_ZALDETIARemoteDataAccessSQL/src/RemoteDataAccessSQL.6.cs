@@ -5,19 +5,16 @@ using System.Data;
 using System.Data.SqlClient;
 using ZALDETIA.IDataAccess;
 using TormeVex;
-using ZALDETIA.LogUtility;
 using System.Transactions;
 using System.Windows.Forms;
 using WeltaRia;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {
-    public class RemoteDataAccessSQL : IDataAccess.ARemoteDataAccessSQL
+    public partial class RemoteDataAccessSQL : IDataAccess.ARemoteDataAccessSQL
     {
         #region Public Members
 
-        public override Guid UserID { get; set; }
 
         /// <summary>
         /// Mirrors client brand assignments onto the user whose UserName equals the client's

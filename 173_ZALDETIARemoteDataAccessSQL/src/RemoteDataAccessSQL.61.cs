@@ -10,10 +10,6 @@ using System.Xml;
 using TormeVex;
 using TormeVex.Quotation;
 using ZALDETIA.IDataAccess;
-using Zaldetia.LogUtility;
-using IStockUnitDataAccess;
-using UnitConfigurationDataAccess;
-using WebService;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -18,7 +18,6 @@ using ZALDETIA.IDataAccess;
 using TormeVex;
 using ZALDETIA.ApplicationConfiguration;
 using System.Data.SqlTypes;
-using UnitConfigurationDataAccess;                          // AUnitConfiguration.cs
 using DataTables = System.Collections.Generic.Dictionary<string, System.Data.DataTable>;
 
 #endregion

@@ -3,18 +3,14 @@ using System.Runtime.CompilerServices;
 using System.Xml.Serialization;
 using System.Data;
 using System.Data.SqlClient;
-using ZALDETIA.LogUtility;
 using System.Collections;
 
 using TormeVex;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.ApplicationConfiguration;
 using TormeVex.Quotation;
-using TormeVex.WebServices;
-using ZALDETIA.Calendar;
 using System.Windows.Forms;
 
-using ZALDETIA.BaseCampIntegrationLibrary;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -7,45 +7,16 @@ using System.Data.SqlClient;
 using System.Runtime.Caching;
 using ZALDETIA.ApplicationConfiguration;
 using TormeVex;
-using TormeVex.AA;
-using TormeVex.AdvancedReporting;
-using TormeVex.AdvancedReporting.Details.Configuration;
-using TormeVex.Admin;
-using TormeVex.Backend;
-using TormeVex.Category;
-using TormeVex.CodTable;
-using TormeVex.CreditCard;
-using TormeVex.CRMIntegration;
-using TormeVex.CRMIntegration.HubSpot;
-using TormeVex.Document;
-using TormeVex.Dropship;
 using TormeVex.Email;
-using TormeVex.Estimating;
-using TormeVex.Image;
-using TormeVex.Integration;
-using TormeVex.JobCost;
-using TormeVex.Notification;
-using TormeVex.Orders;
-using TormeVex.Pricing;
-using TormeVex.Product;
-using TormeVex.Profitability;
-using TormeVex.PurchasedProduct;
 using TormeVex.Quotation;
 using TormeVex.Scheduling;
 using TormeVex.Security;
-using TormeVex.Settings;
-using TormeVex.ShellProduct;
-using TormeVex.ShipDateExclusions;
-using TormeVex.ShippingCwt;
-using TormeVex.StockUnit;
-using TormeVex.Web;
-using ZALDETIA.Configuration.DataAccess.Base;
 using ZALDETIA.IDataAccess;
 using Newtonsoft.Json;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {
-	public class RemoteDataAccessSQL : ARemoteDataAccessSQL
+	public partial class RemoteDataAccessSQL : ARemoteDataAccessSQL
 	{
 		/// <summary>
 		/// Fills oQD from the LoadQuoteV2 row for oQD.QuotationID, then loads its related

@@ -10,10 +10,8 @@ using System.Runtime.InteropServices;
 
 using ZALDETIA.IDataAccess;
 using TormeVex;
-using TormeVex.Detail;
 using TormeVex.NameValue;
 using TormeVex.Quotation;
-using TormeVex.Quotation.DMS;
 
 
 

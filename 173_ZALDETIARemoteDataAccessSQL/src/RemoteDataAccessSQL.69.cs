@@ -20,7 +20,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
     /// <summary>
     /// Provides remote (via web services) data access methods when ODBC is the underlying data store format.
     /// </summary>
-    public class RemoteDataAccessSQL : ZALDETIA.IDataAccess.ARemoteDataAccessSQL
+    public partial class RemoteDataAccessSQL : ZALDETIA.IDataAccess.ARemoteDataAccessSQL
     {
         #region FillLineItemObject
         /// <summary>

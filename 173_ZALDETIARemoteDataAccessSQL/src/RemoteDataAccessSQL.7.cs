@@ -16,20 +16,13 @@ using System.Security.Cryptography;
 using System.Runtime.Caching;
 
 using TormeVex;
-using ZALDETIA.DataLayer;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.StockUnitDataAccess;
 
-using ZALDETIA.RemoteDataAccessSQL.Provisioning;
-using ZALDETIA.ResourceSchedulingDataAccess;
-using ZALDETIA.UnitConfigurationDataAccess;
 
 using System.Data.OleDb;
 
-using ZALDETIA.Calendar;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.LogUtility;
 
 using ZALDETIA.UpdatePKBusinessLogic;
 using Newtonsoft.Json;
@@ -37,9 +30,6 @@ using System.Net.Http;
 using System.Web;
 using System.Net.Http.Headers;
 
-using ZALDETIA.WebServicesCommon;
-using ZALDETIA.UserLibrary;
-using MindFusion.Common;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

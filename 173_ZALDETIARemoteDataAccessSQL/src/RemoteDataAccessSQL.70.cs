@@ -4,18 +4,10 @@ using System.Web;
 using System.Data;
 using System.Linq;
 
-using ZALDETIA.ConfigurationDataAccessLibrary;
 using TormeVex;
 using TormeVex.StockUnits;
 using TormeVex.Quotation;
 using ZALDETIA.IDataAccess;
-using BaseCampIntegrationLibrary;
-using IStockUnitDataAccess;
-using ApplicationConfigurationLibrary;
-using LogUtility;
-using StockUnitDataAccess;
-using UnitConfigurationLibrary;
-using UnitConfigurationDataAccess;
 
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -4,59 +4,21 @@ using System.Data;
 using System.Data.SqlClient;
 
 using TormeVex;
-using TormeVex.AppConfig;
 using TormeVex.Quotation;
-using TormeVex.LauncherClientRequest;
-using TormeVex.ExceptionTracking;
-using TormeVex.ItemMaster;
-using TormeVex.ItemModifier;
-using TormeVex.MultiNote;
-using TormeVex.MultiNoteManagement;
 using TormeVex.NameValue;
-using TormeVex.Packaging;
-using TormeVex.SingleNote;
-using TormeVex.Integration;
-using TormeVex.BaseCampUserDetails;
-using TormeVex.BaseCampUsagePlan;
-using TormeVex.BaseCampUsage;
-using TormeVex.BaseCampInventory;
-using TormeVex.InvoicePayment;
 
 using ZALDETIA.IDataAccess;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.UnitConfigurationDataAccess;
-using ZALDETIA.ResourceSchedulingDataAccess;
 
 using Newtonsoft.Json;
-using PKpKUpdates;
 using System.Linq;
 
 
-using Order;
-using TormeVex.BaseCampStatementDataObject;
-using MindFusion.Reporting;
-using TormeVex.CustomerOrder;
-using TormeVex.BaseCampUnpaidActivityDataObject;
 using System.Reflection.Emit;
 using System.Xml.Serialization;
 using System.Data.OleDb;
-using ClarosUploader;
-using TormeVex.BaseCampCashSettlementObject;
-using TormeVex.APIServices.BaseCamSummaryRequest;
-using TormeVex.APIServices.BaseCamSummaryResponse;
 using System.Web.UI.WebControls;
-using TormeVex.BaseCampEnumDescription;
 
-using TormeVex.StockUnit;
-using TormeVex.InventoryLocations;
-using TormeVex.InventorySites;
-using TormeVex.ClientContactFilter;
-using TormeVex.StockUnitPlaceholder;
-using TormeVex.StockUnitView;
-using TormeVex.BasicRequestResponse;
-using TormeVex.MenuSettings;
-using TormeVex.Exceptions.Router;
-using TormeVex.Exceptions.General;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

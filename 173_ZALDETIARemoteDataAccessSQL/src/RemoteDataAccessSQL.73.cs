@@ -10,7 +10,6 @@ using TormeVex;
 using TormeVex.Quotation;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.RemoteDataAccessSQL;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using ZALDETIA.StockUnitDataAccess;
 using FENMERO.UnitConfigurationDataAccess;
 

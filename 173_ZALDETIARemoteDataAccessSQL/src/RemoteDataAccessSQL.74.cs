@@ -6,16 +6,11 @@ using System.Data;
 using System.Globalization;
 using TormeVex;
 using TormeVex.Quotation;
-using ZALDETIA.UnitConfigurationDataAccess;
 using ZALDETIA.StockUnitDataAccess;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.WebServicesCommon;
-using ZALDETIA.ResourceSchedulingDataAccess;
-using ZALDETIA.BaseCampIntegration.Data;
 using Newtonsoft.Json;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.UpdatePKBusinessLogic;
-using TormeVex.Schedule;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

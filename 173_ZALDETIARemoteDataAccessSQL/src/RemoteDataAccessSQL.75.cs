@@ -8,7 +8,6 @@ using System.ComponentModel.Design.Serialization;
 using TormeVex;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.ResourceSchedulingDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -8,12 +8,7 @@ using System.Security.AccessControl;
 using System.Data.SqlClient;
 using System.Runtime.CompilerServices;
 
-using LogUtility;
-using ApplicationConfiguration;
-using MindFusion.Common;
-using WebServicesCommon;
 using TormeVex;
-using StockUnitDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

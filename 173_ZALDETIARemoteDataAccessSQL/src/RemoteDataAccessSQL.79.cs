@@ -14,11 +14,8 @@ using ZALDETIA.ApplicationConfiguration;
 using TormeVex;
 using TormeVex.NameValue;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.LogUtility;
 using ZALDETIA.UpdatePKBusinessLogic;
-using ZALDETIA.WebServicesCommon;
 
-using Calendar.Business;
 
 using Newtonsoft.Json;
 

@@ -1,10 +1,5 @@
 using TormeVex.Quotation;
-using TormeVex.Users;
-using ZALDETIA.ConfigurationData.DataStructures;
-using ZALDETIA.DataService;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.LogUtility;
-using ZALDETIA.UnitConfigurator;
 using ZALDETIA.UpdatePKBusinessLogic;
 using System;
 using System.Collections;

@@ -15,7 +15,6 @@ using TormeVex;
 using TormeVex.Quotation;
 using TormeVex.StockUnits;
 using ZALDETIA.ApplicationConfiguration;
-using WeltaRia.DataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

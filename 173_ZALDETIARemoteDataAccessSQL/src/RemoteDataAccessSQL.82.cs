@@ -3,18 +3,12 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using System.Data.SqlClient;
 using System.Data;
-using ZALDETIA.WebLicensingClassLibrary;
 using WeltaRia.WebCommon;
 using TormeVex;
-using Calendar;
-using ResourceScheduling;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
-using MindFusion.Common;
 using TormeVex.Scheduling;
-using WeltaRia.WebCommon.Training;
 
-using DebugLogger = ZALDETIA.LogUtility.DebugLogging;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -3,20 +3,13 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Collections.Generic;
 using System.Xml;
-using ApplicationConfiguration;
 using TormeVex;
-using UnitConfigurationDataAccess;
 using System.Net.Mail;
-using ZALDETIA.IStockUnitDataAccess;
-using UpdatePKBusinessLogic;
-using LogUtility;
 using ZALDETIA.IDataAccess;
 using ResourceSchedulingClassLibrary;
 using MindFusion.Scheduling;
-using MindFusion.Common;
 using ResourceSchedulingDataAccess;
 using System.Collections;
-using BaseCampIntegrationLibrary;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -7,22 +7,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
     using System.Data.SqlClient;
     using System.Linq;
 
-    using ZALDETIA.BaseCampIntegrationLibrary;
-    using ZALDETIA.BaseCampIntegrationLibrary.Common;
     using TormeVex;
-    using TormeVex.ProductPricingMaintenance;
     using TormeVex.Quotation;
-    using ZALDETIA.ResourceSchedulingClassLibrary;
-    using ZALDETIA.ResourceSchedulingDataAccess;
-    using ZALDETIA.UserClassLibrary;
-    using ZALDETIA.UserDataAccessInterface;
-    using ZALDETIA.WebServicesCommon;
     using System.Runtime.Caching;
     using System.Windows.Forms;
-    using LogUtility;
     using System.Text;
-    using IODataAccess;
-    using CalendarClassLibrary;
     using ZALDETIA.UpdatePKBusinessLogic;
     #endregion
     #region RemoteDataAccessSQL Class

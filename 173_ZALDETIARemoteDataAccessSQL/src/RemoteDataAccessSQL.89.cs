@@ -6,7 +6,6 @@ using System.Text;
 using System.Runtime.Caching;
 using TormeVex;
 using System.Globalization;
-using ZALDETIA.LogUtility;
 using TormeVex.Quotation;
 using TormeVex.Preferences;
 

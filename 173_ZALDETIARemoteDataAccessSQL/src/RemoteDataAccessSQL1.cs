@@ -8,6 +8,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
     using System.Text;
     using ZALDETIA.IDataAccess;
     using TormeVex;
+    using ParadigmPlus = WeltaRia;
     using TormeVex.NameValue;
 
     public partial class RemoteDataAccessSQL : ARemoteDataAccessSQL

@@ -4,8 +4,6 @@ using System.Collections.Generic;
 using ZALDETIA.ApplicationConfiguration;
 using TormeVex;
 using System.Data.SqlClient;
-using ZALDETIA.LogUtility;
-using ZALDETIA.ResourceSchedulingDataAccess;
 using TormeVex.Quotation;
 
 

@@ -6,7 +6,6 @@ using System.Runtime.Remoting.Lifetime;
 using System.Runtime.Remoting.Messaging;
 
 using TormeVex;
-using TormeVex.CustomSinks;
 using ZALDETIA.RemoteDataAccessSQL;
 
 namespace WeltaRia

@@ -6,7 +6,6 @@ using System.Runtime.Remoting.Channels;
 using System.Runtime.Remoting.Messaging;
 
 using TormeVex;
-using TormeVex.CustomSinks;
 using ZALDETIA.RemoteDataAccessSQL;
 using Encryption = WeltaRia.WebCommon.Encryption;
 using System.Data.SqlClient;

@@ -1,0 +1,6 @@
+namespace TormeVex.PKConformanceRules
+{
+    public class PKConformanceRuleParameter
+    {
+    }
+}

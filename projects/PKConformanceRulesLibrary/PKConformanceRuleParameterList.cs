@@ -1,0 +1,8 @@
+using System.Collections.Generic;
+
+namespace TormeVex.PKConformanceRules
+{
+    public class PKConformanceRuleParameterList : List<PKConformanceRuleParameter>
+    {
+    }
+}

@@ -1,0 +1,15 @@
+namespace TormeVex
+{
+    /// <summary>A promotional price the customer gets for an item on a quote.</summary>
+    public class CustomerPriceItem
+    {
+        public string ItemName { get; set; }
+        public double Price { get; set; }
+
+        /// <summary>How a tiered promotion's discount grows with the quantity.</summary>
+        public enum TieredDiscountTypes
+        {
+            Scaled
+        }
+    }
+}

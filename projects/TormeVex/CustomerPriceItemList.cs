@@ -1,0 +1,6 @@
+using System.Collections.Generic;
+
+namespace TormeVex
+{
+    public class CustomerPriceItemList : List<CustomerPriceItem> { }
+}

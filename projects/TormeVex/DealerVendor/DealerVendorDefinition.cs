@@ -1,0 +1,6 @@
+namespace TormeVex.DealerVendor
+{
+    public class DealerVendorDefinition
+    {
+    }
+}

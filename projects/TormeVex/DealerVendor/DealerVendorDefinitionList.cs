@@ -1,0 +1,8 @@
+using System.Collections.Generic;
+
+namespace TormeVex.DealerVendor
+{
+    public class DealerVendorDefinitionList : List<DealerVendorDefinition>
+    {
+    }
+}

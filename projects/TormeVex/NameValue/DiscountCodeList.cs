@@ -1,0 +1,8 @@
+using System.Collections.Generic;
+
+namespace TormeVex.NameValue
+{
+    public class DiscountCodeList : List<DiscountCode>
+    {
+    }
+}

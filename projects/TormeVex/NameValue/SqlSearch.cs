@@ -1,0 +1,6 @@
+namespace TormeVex.NameValue
+{
+    public class SqlSearch
+    {
+    }
+}

@@ -1,6 +1,0 @@
-using System.Collections.Generic;
-
-namespace TormeVex.Quotation
-{
-    public class CustomerPriceItemList : List<CustomerPriceItem> { }
-}

@@ -1,0 +1,6 @@
+namespace TormeVex.Quotation
+{
+    public class DisplayFieldMetaData
+    {
+    }
+}

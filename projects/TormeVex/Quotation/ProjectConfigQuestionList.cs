@@ -1,0 +1,8 @@
+using System.Collections.Generic;
+
+namespace TormeVex.Quotation
+{
+    public class ProjectConfigQuestionList : List<ProjectConfigQuestion>
+    {
+    }
+}

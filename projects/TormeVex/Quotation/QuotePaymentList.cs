@@ -1,9 +1,0 @@
-using System.Collections.Generic;
-
-namespace TormeVex.Quotation
-{
-    /// <summary>The payments recorded on a quote.</summary>
-    public class QuotePaymentList : List<QuotePayment>
-    {
-    }
-}

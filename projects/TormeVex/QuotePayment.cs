@@ -1,0 +1,16 @@
+using System;
+
+namespace TormeVex
+{
+    /// <summary>A payment recorded on a quote.</summary>
+    public class QuotePayment
+    {
+        public decimal Amount { get; set; }
+        public string Description { get; set; }
+        public string IntegrationID { get; set; }
+        public DateTime Date { get; set; }
+        public int PaymentType { get; set; }
+        public int PaymentStatus { get; set; }
+        public int VoidStatus { get; set; }
+    }
+}

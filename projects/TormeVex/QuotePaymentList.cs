@@ -1,0 +1,9 @@
+using System.Collections.Generic;
+
+namespace TormeVex
+{
+    /// <summary>The payments recorded on a quote.</summary>
+    public class QuotePaymentList : List<QuotePayment>
+    {
+    }
+}

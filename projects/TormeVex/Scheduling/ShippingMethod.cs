@@ -1,0 +1,6 @@
+namespace TormeVex.Scheduling
+{
+    public class ShippingMethod
+    {
+    }
+}

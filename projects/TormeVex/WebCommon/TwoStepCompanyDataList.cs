@@ -1,0 +1,8 @@
+using System.Collections.Generic;
+
+namespace WeltaRia.WebCommon
+{
+    public class TwoStepCompanyDataList : List<TwoStepCompanyData>
+    {
+    }
+}

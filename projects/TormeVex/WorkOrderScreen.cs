@@ -1,0 +1,9 @@
+namespace TormeVex
+{
+    public class WorkOrderScreen
+    {
+        public class CompletedScreen
+        {
+        }
+    }
+}

@@ -1,0 +1,6 @@
+namespace ZALDETIA.IntegrationLog
+{
+    public class IntegrationLog
+    {
+    }
+}

@@ -1,0 +1,8 @@
+using System.Collections.Generic;
+
+namespace ZALDETIA.IntegrationLog
+{
+    public class IntegrationLogSourceList : List<IntegrationLogSource>
+    {
+    }
+}

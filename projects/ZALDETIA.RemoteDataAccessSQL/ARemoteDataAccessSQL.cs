@@ -1,0 +1,38 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Data.SqlClient;
+using TormeVex;
+using TormeVex.NameValue;
+using TormeVex.Quotation;
+using ZALDETIA.ApplicationConfiguration;
+using WeltaRia.WebCommon;
+
+namespace ZALDETIA.IDataAccess
+{
+    /// <summary>
+    /// The server database's data access: what RemoteDataAccessSQL (part 173) does, as its callers
+    /// reach it through the app object. Initialize sets the connection string that every call uses.
+    /// </summary>
+    public abstract partial class ARemoteDataAccessSQL : IDataAccess
+    {
+        /// <summary>The server database's connection string, set by Initialize.</summary>
+        public string ConnectionString { get; private set; }
+
+        /// <summary>The application configuration handed to Initialize (may be null).</summary>
+        public clsApplicationConfiguration AppConfig { get; private set; }
+
+        /// <summary>Whether quotes are saved in the latest database schema version.</summary>
+        public bool SwitchToLatestDBSchemaVersion { get; set; }
+
+        /// <summary>
+        /// Connects to the database at overrideDataBaseLocation, or, when that is empty, to the
+        /// configuration's SQLServerConnectionString.
+        /// </summary>
+        public virtual void Initialize(string overrideDataBaseLocation, clsApplicationConfiguration appConfig)
+        {
+            AppConfig = appConfig;
+            ConnectionString = string.IsNullOrEmpty(overrideDataBaseLocation) && appConfig != null ? appConfig.SQLServerConnectionString : overrideDataBaseLocation;
+        }
+    }
+}

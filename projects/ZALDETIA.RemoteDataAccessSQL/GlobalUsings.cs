@@ -1,0 +1,13 @@
+// The pieces name namespaces by older names too: the shared business types both as TormeVex.X and
+// as CommonLibrary.X (RemoteDataAccessSQL.9.cs with this alias), the client model's WebCommon and
+// DetermineI18NStatus as ParadigmPlus.X (WeltaRia.X), and TormeVex's NameValue and Quotation
+// namespaces by their last names alone. One namespace under two names each.
+global using CommonLibrary = TormeVex;
+global using ParadigmPlus = WeltaRia;
+global using NameValue = TormeVex.NameValue;
+global using Quotation = TormeVex.Quotation;
+// The attachment hash codes the client holds, as the quote web service's data access (042) keeps them.
+global using AttachmentHashCodeList = ZALDETIA.RemoteDataAccess.AttachmentHashCodeList;
+// The older sinks of namespace WeltaRia read their settings as the newer CustomSinks do.
+global using SinkCreationData = ZALDETIA.RemoteDataAccessSQL.CustomSinks.SinkCreationData;
+global using BaseCustomSink = ZALDETIA.RemoteDataAccessSQL.CustomSinks.BaseCustomSink;

@@ -1,0 +1,8 @@
+using System.Collections.Generic;
+
+namespace ZALDETIA.IDataAccess
+{
+    public class QuoteLimitedInfoList : List<QuoteLimitedInfo>
+    {
+    }
+}

@@ -1,0 +1,8 @@
+using System.Collections.Generic;
+
+namespace ZALDETIA.User
+{
+    public class clsUserList : List<clsUser>
+    {
+    }
+}
