@@ -176,7 +176,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			info.QuoteStatus = (QuoteStatus)reader["Status"];
 
 			if (reader["ManufacturingStatus"] != DBNull.Value)
-				info.ManufacturingStatus = (TormeVex.Scheduling.ScheduledStatus)(Convert.ToInt32(reader["ManufacturingStatus"]));
+				info.ManufacturingStatus = (TormeVex.ScheduledStatus)(Convert.ToInt32(reader["ManufacturingStatus"]));
 
 			if (reader["QuoteName"] != DBNull.Value)
 				info.QuoteName = (string)reader["QuoteName"];
@@ -331,7 +331,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 							rootQuoteInfo.Location = (QuoteLocations)myReader["QuoteLocation"];
 
 							if (myReader["ManufacturingStatus"] != DBNull.Value)
-								rootQuoteInfo.ManufacturingStatus = (TormeVex.Scheduling.ScheduledStatus)(Convert.ToInt32(myReader["ManufacturingStatus"]));
+								rootQuoteInfo.ManufacturingStatus = (TormeVex.ScheduledStatus)(Convert.ToInt32(myReader["ManufacturingStatus"]));
 
 							if (myReader["TotalDealerPrice"] != DBNull.Value)
 								rootQuoteInfo.TotalDealerPrice = Convert.ToDouble(myReader["TotalDealerPrice"]);

@@ -5,6 +5,7 @@ using System.Windows.Forms;
 using System.Data;
 using System.Data.SqlClient;
 using TormeVex;
+using TormeVex.Quotation;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

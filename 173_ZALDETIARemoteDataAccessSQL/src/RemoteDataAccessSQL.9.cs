@@ -4,7 +4,6 @@ using Newtonsoft.Json;
 using System;
 using System.Data;
 using System.Data.SqlClient;
-using IDataAccess = ZALDETIA.IDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

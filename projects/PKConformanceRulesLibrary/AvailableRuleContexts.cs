@@ -2,5 +2,10 @@ namespace TormeVex.PKConformanceRules
 {
     public enum AvailableRuleContexts
     {
+        PKTest,
+        PKDatabaseRules,
+        PKTestRules,
+        UnitTestRules,
+
     }
 }

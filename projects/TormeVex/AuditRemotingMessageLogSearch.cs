@@ -1,6 +1,15 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class AuditRemotingMessageLogSearch
     {
+        public DateTime StartDate { get; set; }
+        public DateTime StopDate { get; set; }
+        public int TokenID { get; set; }
+        public Guid MachineID { get; set; }
+        public Guid UserID { get; set; }
+        public int Event { get; set; }
+
     }
 }

@@ -1,6 +1,13 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class BaseRemotingMessageLogDetailDisplay
     {
+        public RemotingMessageLogTypes RemotingMessageLogType { get; set; }
+
+
+        public DateTime EntryTime { get; set; }
+
     }
 }

@@ -2,5 +2,12 @@ namespace TormeVex
 {
     public enum BrandFilterType
     {
+        NoFilter,
+        ClientAssociate,
+        DualAssociate,
+        UserAssociate,
+        OEMOnly,
+        OEMAndOwnerBrand,
+
     }
 }

@@ -5,7 +5,7 @@ using TormeVex.NameValue;
 namespace TormeVex
 {
     /// <summary>The client a configurator works for, written as one clientinfo element.</summary>
-    public class ClientInfo
+    public partial class ClientInfo
     {
         public Guid ClientID { get; set; }
         public string IntegrationID { get; set; }

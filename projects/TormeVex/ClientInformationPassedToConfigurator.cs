@@ -1,7 +1,7 @@
 namespace TormeVex
 {
     /// <summary>The client, its discounts and promotions that a configurator is given.</summary>
-    public class ClientInformationPassedToConfigurator
+    public partial class ClientInformationPassedToConfigurator
     {
     }
 }

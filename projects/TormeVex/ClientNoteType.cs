@@ -2,5 +2,9 @@ namespace TormeVex
 {
     public enum ClientNoteType
     {
+        ID,
+        Name,
+        NoteType,
+
     }
 }

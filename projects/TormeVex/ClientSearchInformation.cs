@@ -3,7 +3,7 @@ using System;
 namespace TormeVex
 {
     /// <summary>A client found by a search: its ID, name and integration ID.</summary>
-    public class ClientSearchInformation
+    public partial class ClientSearchInformation
     {
         public Guid ClientID { get; set; }
         public string ClientName { get; set; }

@@ -1,6 +1,13 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class ClientToPKVendorClientData
     {
+        public int PKVendorID { get; set; }
+        public Guid PKVendorClientID { get; set; }
+        public string PKVendorClientName { get; set; }
+        public ClientAddressToPKVendorClientAddressList ClientAddressToPKVendorClientAddresses { get; set; }
+
     }
 }

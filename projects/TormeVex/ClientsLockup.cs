@@ -1,6 +1,13 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class ClientsLockup
     {
+        public Guid ClientID { get; set; }
+        public int Lockup { get; set; }
+        public double Cost { get; set; }
+        public DateTime ExpirationDate { get; set; }
+
     }
 }

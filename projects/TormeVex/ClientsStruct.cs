@@ -3,7 +3,7 @@ using System;
 namespace TormeVex
 {
     /// <summary>A contact: shipping and billing details, preferences and account.</summary>
-    public class ClientsStruct
+    public partial class ClientsStruct
     {
         public Guid ClientID;
         public string IntegrationID;

@@ -2,5 +2,8 @@ namespace TormeVex
 {
     public enum CreditMemoType
     {
+        ID,
+        Name,
+
     }
 }

@@ -1,7 +1,7 @@
 namespace TormeVex
 {
     /// <summary>A promotional price the customer gets for an item on a quote.</summary>
-    public class CustomerPriceItem
+    public partial class CustomerPriceItem
     {
         public string ItemName { get; set; }
         public double Price { get; set; }

@@ -1,6 +1,15 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class ExceptionRemotingMessageLogDisplay
     {
+        public int ID { get; set; }
+        public long TokenID { get; set; }
+        public string ErrorMessage { get; set; }
+        public string UserName { get; set; }
+        public string MachineName { get; set; }
+        public DateTime EntryDate { get; set; }
+
     }
 }

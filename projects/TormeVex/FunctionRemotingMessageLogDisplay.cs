@@ -1,6 +1,15 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class FunctionRemotingMessageLogDisplay
     {
+        public int ID { get; set; }
+        public long TokenID { get; set; }
+        public string MethodName { get; set; }
+        public string UserName { get; set; }
+        public string MachineName { get; set; }
+        public DateTime EntryDate { get; set; }
+
     }
 }

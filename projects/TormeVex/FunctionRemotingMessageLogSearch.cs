@@ -1,6 +1,14 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class FunctionRemotingMessageLogSearch
     {
+        public DateTime StartDate { get; set; }
+        public DateTime StopDate { get; set; }
+        public int TokenID { get; set; }
+        public Guid MachineID { get; set; }
+        public Guid UserID { get; set; }
+
     }
 }

@@ -2,5 +2,9 @@ namespace TormeVex
 {
     public enum HeldItemType
     {
+        HeldItemTypeID,
+        Name,
+        Active,
+
     }
 }

@@ -1,6 +1,14 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class ImageOverlayTreeNode
     {
+        public int ID { get; set; }
+        public string ImageLocation { get; set; }
+        public DateTime StartDate { get; set; }
+        public DateTime EndDate { get; set; }
+        public int Type { get; set; }
+
     }
 }

@@ -2,7 +2,7 @@ using System.Collections.Generic;
 
 namespace TormeVex
 {
-    public class LineItemDrawingList : List<LineItemDrawing>
+    public class LineItemDrawingList : List<Quotation.LineItemDrawing>
     {
     }
 }

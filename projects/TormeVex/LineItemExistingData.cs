@@ -1,6 +1,17 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class LineItemExistingData
     {
+        public Guid LineItemID { get; set; }
+        public bool LineExists { get; set; }
+        public Quotation.CanceledStatus Canceled { get; set; }
+        public ScheduledStatus ManufacturingStatus { get; set; }
+        public string UnitDrawingHashCode { get; set; }
+        public int UnitDrawingHashCodeCheckDigit { get; set; }
+        public long? LineItemIDInt { get; set; }
+        public bool? CreatedByInternalUser { get; set; }
+
     }
 }

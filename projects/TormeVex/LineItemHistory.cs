@@ -1,6 +1,12 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class LineItemHistory
     {
+        public bool Canceled { get; set; }
+        public Guid LineItemID { get; set; }
+        public int LineNumber { get; set; }
+
     }
 }

@@ -1,6 +1,12 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class LineItemMasterHistory
     {
+        public int LineNumberForDisplay { get; set; }
+
+        public bool AllLinesCanceled { get; set; }
+
     }
 }

@@ -2,5 +2,11 @@ namespace TormeVex
 {
     public enum OrderType
     {
+        ID,
+        DisplayName,
+        IsDefault,
+        HardcodedType,
+        SecuritySetting,
+
     }
 }

@@ -2,5 +2,7 @@ namespace TormeVex
 {
     public enum PKAutomationTemplateTypeEnum
     {
+        PKTesting,
+
     }
 }

@@ -2,5 +2,11 @@ namespace TormeVex
 {
     public enum PKTypes
     {
+        ProdLine,
+        PublicTest,
+        Internal,
+        InternalTest,
+        Customer,
+
     }
 }

@@ -1,6 +1,22 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class PaymentInformation
     {
+        public DateTime PaymentDate { get; set; }
+        public float Amount { get; set; }
+        public float DiscountPercentage { get; set; }
+        public string CreditCardNumber { get; set; }
+        public string CheckNumber { get; set; }
+        public string ExpirationDate { get; set; }
+        public string TaxExemptNumber { get; set; }
+        public string PaymentNotes { get; set; }
+        public string AuthorizationNumber { get; set; }
+        public string AccountNumber { get; set; }
+        public int PaymentMethod { get; set; }
+        public CreditCardTypes CreditCardType { get; set; }
+        public string SubscriptionId { get; set; }
+
     }
 }

@@ -1,6 +1,14 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class PricingProfile
     {
+        public int ProfileID { get; set; }
+        public string Name { get; set; }
+        public DateTime StartDate { get; set; }
+        public DateTime EndDate { get; set; }
+        public Quotation.MarkupTypes MarkupType { get; set; }
+
     }
 }

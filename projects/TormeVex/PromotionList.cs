@@ -3,7 +3,7 @@ using System.Xml;
 namespace TormeVex
 {
     /// <summary>The promotions a configurator offers, written as one PromotionList element.</summary>
-    public class PromotionList
+    public partial class PromotionList
     {
         public void GetSerialization(XmlWriter myXmlTextWriter)
         {

@@ -3,7 +3,7 @@ using System;
 namespace TormeVex
 {
     /// <summary>A payment recorded on a quote.</summary>
-    public class QuotePayment
+    public partial class QuotePayment
     {
         public decimal Amount { get; set; }
         public string Description { get; set; }

@@ -1,6 +1,11 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class RapidResponseReason
     {
+        public int ID { get; set; }
+        public string Name { get; set; }
+
     }
 }

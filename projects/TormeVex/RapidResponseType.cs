@@ -2,5 +2,8 @@ namespace TormeVex
 {
     public enum RapidResponseType
     {
+        ID,
+        Name,
+
     }
 }

@@ -4,5 +4,7 @@ namespace TormeVex
     /// it as its number.</summary>
     public enum ScheduledStatus
     {
+        Deleted,
+
     }
 }

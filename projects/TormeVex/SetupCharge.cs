@@ -1,7 +1,7 @@
 namespace TormeVex
 {
     /// <summary>A setup charge on a quote.</summary>
-    public class SetupCharge
+    public partial class SetupCharge
     {
     }
 }

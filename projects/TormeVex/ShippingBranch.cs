@@ -1,6 +1,11 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class ShippingBranch
     {
+        public Guid ParentBranchID { get; set; }
+
+
     }
 }

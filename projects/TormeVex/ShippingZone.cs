@@ -1,6 +1,12 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class ShippingZone
     {
+        public Guid ShippingZoneID { get; set; }
+        public string Name { get; set; }
+        public string Notes { get; set; }
+
     }
 }

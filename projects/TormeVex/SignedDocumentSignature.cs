@@ -4,7 +4,7 @@ using System.Drawing;
 namespace TormeVex
 {
 	/// <summary>A signature given on a quote's document: who signed, when, and the signature drawn.</summary>
-	public class SignedDocumentSignature
+	public partial class SignedDocumentSignature
 	{
 		public string Name { get; set; }
 		public DateTime SignatureDate { get; set; }

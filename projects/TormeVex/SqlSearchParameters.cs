@@ -1,6 +1,16 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class SqlSearchParameters
     {
+        public int MaxNumberOfResults { get; set; }
+        public bool SearchArchive { get; set; }
+        public bool ShowAggregateQuoteStatuses { get; set; }
+        public bool ShowWorkflowQuotesAsOrdered { get; set; }
+        public bool SearchWithinViewableRights { get; set; }
+        public bool ImportAllQuotes { get; set; }
+        public bool AllowParallelism { get; set; }
+
     }
 }

@@ -2,5 +2,9 @@ namespace TormeVex
 {
     public enum StatusTypes
     {
+        Active,
+        Inactive,
+        InActive,
+
     }
 }

@@ -4,6 +4,8 @@ namespace TormeVex
     /// contexts takes the positive ones).</summary>
     public enum UserContexts
     {
+        Order,
+
         Dealer = 1
     }
 }

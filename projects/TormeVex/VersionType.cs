@@ -2,5 +2,9 @@ namespace TormeVex
 {
     public enum VersionType
     {
+        PK,
+        PKVersion,
+        Catalog,
+
     }
 }

@@ -2,5 +2,10 @@ namespace TormeVex
 {
     public enum WorkflowStatus
     {
+        StatusOrder,
+        StatusType,
+        StatusID,
+        StatusName,
+
     }
 }

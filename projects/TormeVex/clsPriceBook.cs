@@ -1,6 +1,16 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class clsPriceBook
     {
+        public int ID { get; set; }
+        public string Name { get; set; }
+        public DateTime StartDate { get; set; }
+        public DateTime EndDate { get; set; }
+        public string BackendName { get; set; }
+        public bool AvailableForAllClients { get; set; }
+        public bool IsDefault { get; set; }
+
     }
 }

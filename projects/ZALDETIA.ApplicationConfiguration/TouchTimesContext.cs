@@ -6,6 +6,11 @@ namespace ZALDETIA.ApplicationConfiguration
     /// </summary>
     public enum TouchTimesContext
     {
+        All,
+        Service,
+        Component,
+        Problem,
+
         Profile = 1,
         Quote = 2,
         Line = 3

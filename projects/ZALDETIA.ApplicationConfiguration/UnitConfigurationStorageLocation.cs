@@ -3,6 +3,8 @@ namespace ZALDETIA.ApplicationConfiguration
     /// <summary>Where unit configurations are stored besides SQL: nowhere else, or Azure blob storage.</summary>
     public enum UnitConfigurationStorageLocation
     {
+        Convert,
+
         NotSpecified,
         Azure
     }

@@ -15,7 +15,7 @@ namespace ZALDETIA.ApplicationConfiguration
     /// named Note1 to Note6) are read by their own classes. A setting that no file gives keeps its
     /// default: empty, false or 0. Only the members the built files call are here.
     /// </summary>
-    public class clsApplicationConfiguration : LocalDataAccessConfiguration
+    public partial class clsApplicationConfiguration : LocalDataAccessConfiguration
     {
         public const string ConfigFileName = "Braberen.config.enc";
         public const string IPConfigFileName = "BraberenIP.config";

@@ -11,3 +11,4 @@ global using AttachmentHashCodeList = ZALDETIA.RemoteDataAccess.AttachmentHashCo
 // The older sinks of namespace WeltaRia read their settings as the newer CustomSinks do.
 global using SinkCreationData = ZALDETIA.RemoteDataAccessSQL.CustomSinks.SinkCreationData;
 global using BaseCustomSink = ZALDETIA.RemoteDataAccessSQL.CustomSinks.BaseCustomSink;
+global using IDataAccess = ZALDETIA.IDataAccess;

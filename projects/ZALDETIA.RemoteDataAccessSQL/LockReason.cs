@@ -3,6 +3,17 @@ namespace ZALDETIA.IDataAccess
     /// <summary>Why a quote can or cannot be changed by the user, as the server tells it.</summary>
     public enum LockReason
     {
+        Archived,
+        Unknown,
+        CheckedOut,
+        Personal,
+        NoAccess,
+        ServerProcessing,
+        ForMe,
+        Locked,
+        Available,
+        ForOrderProcess,
+
         NotLocked,
         /// <summary>The user keeps quotes only locally, so the server holds no lock for it.</summary>
         ExternalUserAlwaysSaveQuotesLocalOnly

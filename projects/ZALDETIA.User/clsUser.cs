@@ -7,7 +7,7 @@ namespace ZALDETIA.User
     /// The logged-in user. Its rights are the merged security XML of its group, client and own
     /// settings: a ZALDETIASecurity root with one element per setting, e.g. &lt;ManageUsers value="1" /&gt;.
     /// </summary>
-    public class clsUser
+    public partial class clsUser
     {
         private string m_sSecurityXML = "<ZALDETIASecurity />";
         private ZALDETIA.ApplicationPrefs.ApplicationPrefs m_oApplicationPreferences = new ZALDETIA.ApplicationPrefs.ApplicationPrefs();

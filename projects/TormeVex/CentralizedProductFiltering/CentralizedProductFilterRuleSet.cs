@@ -1,6 +1,10 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex.CentralizedProductFiltering
 {
     public class CentralizedProductFilterRuleSet
     {
+        public int BrandId { get; set; }
+
     }
 }

@@ -1,6 +1,11 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex.NameValue
 {
     public class SqlSearch
     {
+        public string FieldName { get; set; }
+        public System.Type FieldType { get; set; }
+
     }
 }

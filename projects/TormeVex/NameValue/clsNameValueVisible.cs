@@ -10,7 +10,7 @@ namespace TormeVex.NameValue
     /// whether it shows, whether it is custom or overridden, and the group it belongs to.
     /// </summary>
     [Serializable]
-    public class clsNameValueVisible : AWTSBinarySerialization, ICloneable
+    public partial class clsNameValueVisible : AWTSBinarySerialization, ICloneable
     {
         private const short m_iBinarySerializeVersion = 1;
 

@@ -1,7 +1,7 @@
 namespace TormeVex.Quotation
 {
     /// <summary>A customer promotion applied to a line item.</summary>
-    public class AppliedCustomerPromotion
+    public partial class AppliedCustomerPromotion
     {
         public bool IsTieredPromotion { get; set; }
         public CustomerPriceItem.TieredDiscountTypes TieredDiscountType { get; set; }

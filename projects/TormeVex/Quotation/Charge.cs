@@ -5,7 +5,7 @@ namespace TormeVex.Quotation
     /// takes per unit of the line; the charge types pick the parts the dealer and the customer pay.
     /// The totals are set by ChargeList.ComputePricing.
     /// </summary>
-    public class Charge
+    public partial class Charge
     {
         public string ChargeName { get; set; }
         public InstallationChargeTypes DealerChargeType { get; set; }

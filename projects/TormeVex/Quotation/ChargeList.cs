@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace TormeVex.Quotation
 {
     /// <summary>A line item's installation charges and their dealer and customer totals.</summary>
-    public class ChargeList : List<Charge>
+    public partial class ChargeList : List<Charge>
     {
         /// <summary>Sum of the charges' dealer extended prices, set by ComputePricing.</summary>
         public decimal DealerTotal { get; private set; }

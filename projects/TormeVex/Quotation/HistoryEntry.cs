@@ -3,7 +3,7 @@ using System;
 namespace TormeVex.Quotation
 {
     /// <summary>An entry of a quote's history: what was done, by whom, with a note.</summary>
-    public class HistoryEntry
+    public partial class HistoryEntry
     {
         public Guid ID { get; set; }
         public Guid QuoteID { get; set; }

@@ -2,5 +2,5 @@ using System.Collections.Generic;
 
 namespace TormeVex.Quotation
 {
-    public class LineItemMasterList : List<clsLineItemMaster> { }
+    public partial class LineItemMasterList : List<clsLineItemMaster> { }
 }

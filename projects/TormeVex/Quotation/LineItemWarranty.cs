@@ -6,5 +6,6 @@ namespace TormeVex.Quotation
     public class LineItemWarranty
     {
         public DateTime ExpirationDate { get; set; }
+        public string Notes { get; set; }
     }
 }

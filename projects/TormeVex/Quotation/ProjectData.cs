@@ -3,7 +3,7 @@ using System.Xml;
 namespace TormeVex.Quotation
 {
     /// <summary>The project a quote belongs to; ProjectID is -1 until it is known.</summary>
-    public class ProjectData
+    public partial class ProjectData
     {
         public int ProjectID { get; set; } = -1;
         public string ProjectName { get; set; } = string.Empty;

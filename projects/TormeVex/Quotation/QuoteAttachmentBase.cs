@@ -3,7 +3,7 @@ using System;
 namespace TormeVex.Quotation
 {
     /// <summary>A file attached to a quote; its data is loaded on demand.</summary>
-    public class QuoteAttachmentBase
+    public partial class QuoteAttachmentBase
     {
         public Guid ID { get; set; } = Guid.NewGuid();
         public Guid QuoteID { get; set; }

@@ -3,7 +3,7 @@ using System;
 namespace TormeVex.Quotation
 {
     /// <summary>A link between a parent quote and a quote made from it.</summary>
-    public class QuoteRelationShip
+    public partial class QuoteRelationShip
     {
         public Guid ParentID { get; set; }
         public Guid ChildID { get; set; }

@@ -3,6 +3,25 @@ namespace TormeVex.Quotation
     /// <summary>The state of a quote in its life; stored as an int.</summary>
     public enum QuoteStatus
     {
+        Processing,
+        Open,
+        Working,
+        Accepted,
+        Opportunity,
+        Engineer,
+        eCreated,
+        eDeleted,
+        Deleted,
+        NotSet,
+        Closed,
+        PendingVerification,
+        OrderVerificationComplete,
+        CanceledAfterBeingPlacedInAPO,
+        ReadyForRelease,
+        DELETED,
+        TEMPLATE,
+        Quote,
+
         Nothing,
         RetailSale,
         NotSpecified,

@@ -2,5 +2,7 @@ namespace TormeVex.Quotation
 {
     public enum SpecialOrderStatus
     {
+        Test,
+
     }
 }

@@ -1,8 +1,11 @@
+using System;
 using System.Collections.Generic;
 
 namespace TormeVex.Quotation
 {
     public class SpecialOrderStatusList : List<SpecialOrderStatus>
     {
+        public int FinalStatusID { get; set; }
+
     }
 }

@@ -5,7 +5,7 @@ using System.Linq;
 namespace TormeVex.Quotation
 {
     /// <summary>A line item under a line item master, with the sub-lines under it.</summary>
-    public class clsLineItem
+    public partial class clsLineItem
     {
         public Guid LineItemID { get; set; } = Guid.NewGuid();
         public int Number { get; set; }

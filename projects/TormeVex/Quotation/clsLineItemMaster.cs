@@ -5,7 +5,7 @@ using System.Xml;
 namespace TormeVex.Quotation
 {
     /// <summary>A quote line: the master, the line items and sub-lines under it, and its drawings.</summary>
-    public class clsLineItemMaster
+    public partial class clsLineItemMaster
     {
         public Guid LineItemMasterID { get; set; } = Guid.NewGuid();
 

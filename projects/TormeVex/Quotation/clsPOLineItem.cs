@@ -3,7 +3,7 @@ using System;
 namespace TormeVex.Quotation
 {
     /// <summary>The purchase order data of a line item.</summary>
-    public class clsPOLineItem
+    public partial class clsPOLineItem
     {
         public DateTime BookDate { get; set; }
     }

@@ -6,7 +6,7 @@ using System.Xml;
 namespace TormeVex.Quotation
 {
     /// <summary>A quote: its header, project, lines and attachments.</summary>
-    public class clsQuotation : IEnumerable
+    public partial class clsQuotation : IEnumerable
     {
         public Guid QuotationID { get; set; }
         public Guid ClientID { get; set; }

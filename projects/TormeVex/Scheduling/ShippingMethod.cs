@@ -1,6 +1,24 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex.Scheduling
 {
     public class ShippingMethod
     {
+        public ShippingInfoTypes TrackingNumberType { get; set; }
+        public ShippingInfoTypes TruckingMethodType { get; set; }
+
+
+        public bool AlwaysVisible { get; set; }
+        public string Name { get; set; }
+        public string Notes { get; set; }
+        public string AccountingNote { get; set; }
+        public string FreightCode { get; set; }
+        public Guid ShippingMethodID { get; set; }
+        public bool UseCalender { get; set; }
+        public bool VisibleToConsumer { get; set; }
+        public bool NeedTrailer { get; set; }
+        public FOB DefaultFOB { get; set; }
+        public FOB ShippingAddressDefaultFOB { get; set; }
+
     }
 }

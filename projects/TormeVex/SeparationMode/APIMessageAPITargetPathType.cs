@@ -3,6 +3,9 @@ namespace TormeVex.SeparationMode
     /// <summary>The API an ApiMessageQueue row is sent to.</summary>
     public enum APIMessageAPITargetPathType
     {
+        MANUFACTURER_WEBAPI,
+        ERP_WEBAPI,
+
         WTSAPI
     }
 }

@@ -2,5 +2,11 @@ namespace WeltaRia.WebCommon
 {
     public enum LimitedActions
     {
+        GroupName,
+        AssociatedSecurity,
+        StatusName,
+        StatusLevel,
+        AcceptedActions,
+
     }
 }

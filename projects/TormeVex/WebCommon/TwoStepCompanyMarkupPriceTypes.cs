@@ -2,5 +2,7 @@ namespace WeltaRia.WebCommon
 {
     public enum TwoStepCompanyMarkupPriceTypes
     {
+        TwoStepCostOnly,
+
     }
 }

@@ -2,5 +2,8 @@ namespace WeltaRia.WebCommon
 {
     public enum TwoStepCompanyMarkupTypes
     {
+        TwoStepDefault,
+        NoRestriction,
+
     }
 }

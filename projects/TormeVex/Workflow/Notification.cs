@@ -6,7 +6,7 @@ namespace TormeVex
     /// A change to a workflow task (its action, from OldDate to TargetDate) and, in
     /// NotificationList, the changes it triggers on other tasks.
     /// </summary>
-    public class Notification
+    public partial class Notification
     {
         public Notification()
         {

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace TormeVex
 {
     /// <summary>The tasks of a quote's workflow.</summary>
-    public class QuoteTaskList : List<QuoteTask>
+    public partial class QuoteTaskList : List<QuoteTask>
     {
         /// <summary>The first task with this TaskID, or null. An int index is a TaskID, not a position.</summary>
         public new QuoteTask this[int taskID]

@@ -8,7 +8,7 @@ namespace TormeVex
     /// A quote's workflow: the workflow it runs, its start and length in days, its tasks and their
     /// links, the notifications waiting on it and the history entries not yet saved.
     /// </summary>
-    public class QuoteWFInfo
+    public partial class QuoteWFInfo
     {
         public Guid QuoteID { get; set; }
         public string QuoteNumber { get; set; }

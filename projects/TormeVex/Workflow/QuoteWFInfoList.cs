@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace TormeVex
 {
     /// <summary>Quote workflows.</summary>
-    public class QuoteWFInfoList : List<QuoteWFInfo>
+    public partial class QuoteWFInfoList : List<QuoteWFInfo>
     {
     }
 }

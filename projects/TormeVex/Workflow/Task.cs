@@ -1,7 +1,7 @@
 namespace TormeVex
 {
     /// <summary>A task definition that workflows are built from.</summary>
-    public class Task
+    public partial class Task
     {
         public int TaskID { get; set; }
         public string Name { get; set; }

@@ -1,7 +1,7 @@
 namespace TormeVex
 {
     /// <summary>A workflow template: its tasks, the links between them and its length in days.</summary>
-    public class Workflow
+    public partial class Workflow
     {
         public int WorkflowID { get; set; }
         public string Name { get; set; }

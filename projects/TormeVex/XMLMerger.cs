@@ -1,6 +1,6 @@
 using System.Xml;
 
-namespace ZALDETIA.User
+namespace TormeVex
 {
     /// <summary>
     /// Merges two security XMLs (a root with one element per setting): the result holds every setting

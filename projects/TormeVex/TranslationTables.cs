@@ -1,6 +1,6 @@
 namespace TormeVex
 {
-    public class LineItemDrawing
+    public class TranslationTables
     {
     }
 }

@@ -1,6 +1,8 @@
-namespace TormeVex
+namespace TormeVex.Quotation
 {
     public enum OrderAcknowledgementTypes
     {
+        None,
+
     }
 }

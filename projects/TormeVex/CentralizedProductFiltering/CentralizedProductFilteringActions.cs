@@ -1,0 +1,6 @@
+namespace TormeVex.CentralizedProductFiltering
+{
+    public enum CentralizedProductFilteringActions
+    {
+    }
+}

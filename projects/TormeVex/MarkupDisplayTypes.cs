@@ -1,0 +1,6 @@
+namespace TormeVex
+{
+    public enum MarkupDisplayTypes
+    {
+    }
+}

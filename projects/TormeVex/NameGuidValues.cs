@@ -1,0 +1,10 @@
+using System;
+using System.Collections.Generic;
+namespace TormeVex
+{
+    public class NameGuidValues
+    {
+        public int Count { get; set; }
+
+    }
+}

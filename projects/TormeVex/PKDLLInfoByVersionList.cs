@@ -1,0 +1,8 @@
+using System.Collections.Generic;
+
+namespace TormeVex
+{
+    public class PKDLLInfoByVersionList : List<PKDLLInfoByVersion>
+    {
+    }
+}

@@ -1,0 +1,10 @@
+namespace TormeVex
+{
+    public enum POLineItemStatusCodeIDs
+    {
+        POLineItemID,
+        StatusCode1ID,
+        StatusCode2ID,
+
+    }
+}

@@ -1,0 +1,29 @@
+using System;
+using System.Collections.Generic;
+namespace TormeVex.Preferences
+{
+    public class QuotingPreferences
+    {
+        public static bool CheckForTranslation { get; set; }
+
+
+        public Preferences.clsPreferencesList ConfiguratorPreferences { get; set; }
+        public float MarginAmt { get; set; }
+        public float MarginPct { get; set; }
+        public double Tax1 { get; set; }
+        public double Tax2 { get; set; }
+        public float FreightAmt { get; set; }
+        public float FreightPct { get; set; }
+        public bool FreightTaxable { get; set; }
+        public float LaborAmt { get; set; }
+        public float LaborPct { get; set; }
+        public bool LaborTaxable { get; set; }
+        public string Disclaimer { get; set; }
+        public NameValue.DiscountCodeList DiscountCodes { get; set; }
+        public NameValue.DiscountCodeList CustomerListPriceCodes { get; set; }
+        public float CPCMarkupAmt { get; set; }
+        public float CPCMarkupPct { get; set; }
+        public Quotation.MarkupTypes MarkupType { get; set; }
+
+    }
+}

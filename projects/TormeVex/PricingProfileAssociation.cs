@@ -1,0 +1,11 @@
+using System;
+using System.Collections.Generic;
+namespace TormeVex
+{
+    public class PricingProfileAssociation
+    {
+        public Guid AssociationID { get; set; }
+
+
+    }
+}

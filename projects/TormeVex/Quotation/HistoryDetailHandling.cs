@@ -1,0 +1,10 @@
+namespace TormeVex.Quotation
+{
+    public enum HistoryDetailHandling
+    {
+        HideDetail,
+        Standard,
+        ValueChanged,
+
+    }
+}

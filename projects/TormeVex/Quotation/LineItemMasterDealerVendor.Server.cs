@@ -1,0 +1,11 @@
+using System;
+using System.Collections.Generic;
+
+namespace TormeVex.Quotation
+{
+    /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
+    public partial class LineItemMasterDealerVendor
+    {
+        public Guid QuoteID { get; set; }
+    }
+}

@@ -1,0 +1,14 @@
+using System;
+using System.Collections.Generic;
+
+namespace TormeVex.Quotation
+{
+    /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
+    public partial class ProjectData
+    {
+        public DateTime LastServerUpdate { get; set; }
+        public byte PriceOnTable { get; set; }
+        public bool GainedEntry { get; set; }
+        public DateTime GainedEntryDate { get; set; }
+    }
+}

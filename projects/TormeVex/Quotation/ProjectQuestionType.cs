@@ -1,0 +1,8 @@
+namespace TormeVex.Quotation
+{
+    public enum ProjectQuestionType
+    {
+        AutoSaveText,
+
+    }
+}

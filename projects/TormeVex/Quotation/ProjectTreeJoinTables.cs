@@ -1,0 +1,9 @@
+namespace TormeVex.Quotation
+{
+    public enum ProjectTreeJoinTables
+    {
+        Clients,
+        Contacts,
+
+    }
+}

@@ -1,0 +1,6 @@
+namespace TormeVex.Quotation
+{
+    public enum SiteMeasurementStatuses
+    {
+    }
+}

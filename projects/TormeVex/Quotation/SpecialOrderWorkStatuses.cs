@@ -1,0 +1,9 @@
+namespace TormeVex.Quotation
+{
+    public enum SpecialOrderWorkStatuses
+    {
+        WaitingForAssignment,
+        NoWorkStatus,
+
+    }
+}

@@ -1,0 +1,64 @@
+using System;
+using System.Collections.Generic;
+
+namespace TormeVex.Quotation
+{
+    /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
+    public partial class clsLineItemMaster
+    {
+        public int NumberForDisplay { get; set; }
+        public string OriginalUnitConfigurationHashCode { get; set; }
+
+        public int PKVersionNumber { get; set; }
+        public Guid OriginalLineItemMasterID { get; set; }
+        public int OrigNumber { get; set; }
+        public string i360LineXML { get; set; }
+        public string i360ConfiguratorVersion { get; set; }
+        public string i360ConfigurationVersion { get; set; }
+        public string i360ConfigurationName { get; set; }
+        public Guid SourceLineItemMaster { get; set; }
+        public int ReturnLIM { get; set; }
+        public int ClientSKUID { get; set; }
+        public StockUnits.StockUnitDescription ClientSKU { get; set; }
+        public LineItemMasterReorderDetails ReorderDetails { get; set; }
+        public bool CallConfiguratorOnQtyChange { get; set; }
+        public QuoteVerificationStatuses QuoteVerificationStatus { get; set; }
+        public Guid QuoteVerificationCompletedUserID { get; set; }
+        public Guid QuoteVerificationStatusModifiedUserID { get; set; }
+        public double Price { get; set; }
+        public bool NumberLocked { get; set; }
+        public bool GenerateBOM { get; set; }
+        public string Token { get; set; }
+        public bool IsUnitConfigurationLoaded { get; set; }
+        public string UnitConfigurationHashCode { get; set; }
+        public int UnitConfigurationHashCheckDigit { get; set; }
+        public string UnitDrawingHashCode { get; set; }
+        public int UnitDrawingHashCheckDigit { get; set; }
+        public bool NeedsExtraServerProcessing { get; set; }
+        public bool IsDealerQuoteLine { get; set; }
+        public bool SelectedEstimateLine { get; set; }
+        public string DescriptionXML { get; set; }
+        public bool isFromQuoteTemplate { get; set; }
+        public bool ContractAdjustment { get; set; }
+        public int LineItemOptionsExtracted { get; set; }
+        public bool ExcludeFromPostOrderIntegrations { get; set; }
+        public ConfiguratorClasses ConfiguratorClass { get; set; }
+        public DateTime UnitConfigLastModified { get; set; }
+        public string CustomHashCode { get; set; }
+        public int CentralizedProductFilterRuleVersion { get; set; }
+        public DateTime LastPKModification { get; set; }
+        public DateTime LastEngineeringTime { get; set; }
+        public bool DMSServicePlaceholder { get; set; }
+        public PartUnitOfMeasureSource PartUnitOfMeasureSource { get; set; }
+        public byte InitialConfigurationMethod { get; set; }
+        public Guid ImageFileID { get; set; }
+        public int ClientSKUVersion { get; set; }
+        public int PKCultureID { get; set; }
+        public System.IO.MemoryStream SerializedDrawingPrimes { get; set; }
+        public byte[] SpecialUnitDrawingNative { get; set; }
+        public System.IO.MemoryStream SpecialUnitDrawing { get; set; }
+        public bool SpecialUnitDrawingSet { get; set; }
+        public string CustomIntegrationHashCode { get; set; }
+        public List<LineItemDrawing> AdditionalDrawings { get; set; }
+    }
+}

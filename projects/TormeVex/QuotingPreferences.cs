@@ -1,6 +1,0 @@
-namespace TormeVex
-{
-    public class QuotingPreferences
-    {
-    }
-}

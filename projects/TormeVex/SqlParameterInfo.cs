@@ -1,0 +1,12 @@
+using System;
+using System.Collections.Generic;
+namespace TormeVex
+{
+    public class SqlParameterInfo
+    {
+        public System.Data.SqlDbType Type { get; set; }
+        public string Name { get; set; }
+
+
+    }
+}

@@ -1,0 +1,11 @@
+namespace TormeVex
+{
+    public enum TabletQuoteType
+    {
+        DetailLineItem,
+        LineGroup,
+        ABTest,
+        ExhibitProduction,
+
+    }
+}

@@ -1,0 +1,8 @@
+namespace TormeVex
+{
+    public enum TransactionStatuses
+    {
+        SUCCESS_OR_APPROVED,
+
+    }
+}

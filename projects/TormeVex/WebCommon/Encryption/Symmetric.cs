@@ -1,0 +1,6 @@
+namespace WeltaRia.WebCommon.Encryption
+{
+    public class Symmetric
+    {
+    }
+}

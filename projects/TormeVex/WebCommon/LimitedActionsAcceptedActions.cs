@@ -1,0 +1,6 @@
+namespace WeltaRia.WebCommon
+{
+    public enum LimitedActionsAcceptedActions
+    {
+    }
+}

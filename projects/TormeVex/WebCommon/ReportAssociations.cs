@@ -1,0 +1,6 @@
+namespace WeltaRia.WebCommon
+{
+    public class ReportAssociations
+    {
+    }
+}

@@ -1,0 +1,12 @@
+using System;
+using System.Collections.Generic;
+
+namespace TormeVex
+{
+    /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
+    public partial class QuoteWFLink
+    {
+        public int ParentID { get; set; }
+        public int ChildID { get; set; }
+    }
+}

@@ -1,0 +1,18 @@
+using System;
+using System.Collections.Generic;
+
+namespace TormeVex
+{
+    /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
+    public partial class Workflow
+    {
+        public int ParentID { get; set; }
+        public bool EmailSubmitter { get; set; }
+        public bool IsCustomProcessWF { get; set; }
+        public WorkflowStepList Steps { get; set; }
+        public string ParentName { get; set; }
+        public bool OrderTypeDefault { get; set; }
+        public bool BusinessSegmentDefault { get; set; }
+        public bool ClientDefault { get; set; }
+    }
+}

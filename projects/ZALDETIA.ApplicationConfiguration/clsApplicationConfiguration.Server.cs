@@ -1,0 +1,29 @@
+using System;
+using System.Collections.Generic;
+
+namespace ZALDETIA.ApplicationConfiguration
+{
+    /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
+    public partial class clsApplicationConfiguration
+    {
+        public bool GenerateLineItemHistoryForChildLines { get; set; }
+        public string InstallationChargeLabel { get; set; }
+        public bool GenerateLineItemHistoryForNumbersLessThanZero { get; set; }
+        public bool CheckForTranslatedPrefsGlobalChanges { get; set; }
+        public bool SwitchToLatestDBSchemaVersion { get; set; }
+        public bool PrependClientIDToClientNameInSearch { get; set; }
+        public bool AllowInternalUserClientAssociations { get; set; }
+        public bool EnableTwoStepCompanyPricingFields { get; set; }
+        public bool ShowAllLinesForSpecialOrderLIMsInCustomProcess { get; set; }
+        public bool UseSnapshotTransaction { get; set; }
+        public bool ShowCustomQuoteStatusTab { get; set; }
+        public string CustomStoredProcedureToExecuteOnSQLSave { get; set; }
+        public bool SaveWorkflowQueueNotifications { get; set; }
+        public bool InstallationChargesUseMetricUnits { get; set; }
+        public bool SyncBrandFilteringBetweenUserAndClient { get; set; }
+        public bool TwoStepStoresCustomerPricingInExtraFields { get; set; }
+        public bool EnableProductFilterVersionFilteringRules { get; set; }
+        public bool GenerateBOMOnClientMachine { get; set; }
+        public bool GenerateBOMOnClientMachineForExternalUsers { get; set; }
+    }
+}

@@ -1,0 +1,6 @@
+namespace ZALDETIA.IntegrationLog
+{
+    public enum IntegrationLogType
+    {
+    }
+}

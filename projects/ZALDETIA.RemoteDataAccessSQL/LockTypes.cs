@@ -1,0 +1,6 @@
+namespace ZALDETIA.IDataAccess
+{
+    public enum LockTypes
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace ZALDETIA.RemoteDataAccessSQL
+{
+    public class RemoteDataAccessSQLResources
+    {
+    }
+}

@@ -1,0 +1,9 @@
+namespace ZALDETIA.IDataAccess
+{
+    public enum RemotedDataAccessAuthStatus
+    {
+        IncorrectCredentials,
+        InvalidToken,
+
+    }
+}
