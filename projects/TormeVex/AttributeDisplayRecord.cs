@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class AttributeDisplayRecord
     {
+        public string DisplayName { get; set; }
+
         public string AnswerName { get; set; }
 
 

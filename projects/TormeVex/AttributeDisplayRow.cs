@@ -1,6 +1,11 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class AttributeDisplayRow
     {
+        public int UnitNumber { get; set; }
+        public List<TormeVex.AttributeDisplayRecord> AttributeDisplay { get; set; }
+
     }
 }

@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class AuditRemotingMessageLogSearch
     {
+        public int MaxRecords { get; set; }
+
         public DateTime StartDate { get; set; }
         public DateTime StopDate { get; set; }
         public int TokenID { get; set; }

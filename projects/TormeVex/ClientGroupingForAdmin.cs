@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class ClientGroupingForAdmin
     {
+        public List<System.Guid> ChildGroupingIDs { get; set; }
+
         public Guid ClientGroupingID { get; set; }
         public string GroupBackendName { get; set; }
         public string GroupType { get; set; }

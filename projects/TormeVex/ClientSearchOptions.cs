@@ -4,6 +4,10 @@ namespace TormeVex
 {
     public class ClientSearchOptions
     {
+        public string BillToSearchString { get; set; }
+        public string ExtraField4SearchString { get; set; }
+        public bool UserID { get; set; }
+
         public string IntegrationIDSearchString { get; set; }
         public string NameSearchString { get; set; }
         public bool OnlyParentClients { get; set; }

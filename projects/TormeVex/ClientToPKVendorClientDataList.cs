@@ -1,8 +1,11 @@
+using System;
 using System.Collections.Generic;
 
 namespace TormeVex
 {
     public class ClientToPKVendorClientDataList : List<ClientToPKVendorClientData>
     {
+        public Guid ClientID { get; set; }
+
     }
 }

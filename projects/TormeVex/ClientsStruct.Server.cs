@@ -6,6 +6,33 @@ namespace TormeVex
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class ClientsStruct
     {
+        public string DiscountCodes { get; set; }
+        public string CustomerListPriceCodes { get; set; }
+        public List<TormeVex.Preferences.clsPreferences> ConfiguratorPreferences { get; set; }
+        public string ShipMobilePhone { get; set; }
+        public string BillMobilePhone { get; set; }
+        public string BillEmail { get; set; }
+        public string JobAddress { get; set; }
+        public string JobAddress2 { get; set; }
+        public string JobCity { get; set; }
+        public string JobState { get; set; }
+        public string JobZip { get; set; }
+        public string JobPhone { get; set; }
+        public string JobMobilePhone { get; set; }
+        public string JobEmail { get; set; }
+        public string JobName2 { get; set; }
+        public string JobBusinessPhone { get; set; }
+        public string JobBusinessPhone2 { get; set; }
+        public string JobMobilePhone2 { get; set; }
+        public string JobFax { get; set; }
+        public string ShipSalutation { get; set; }
+        public string GenName { get; set; }
+        public string GenPhone { get; set; }
+        public string GenAddress { get; set; }
+        public string GenCity { get; set; }
+        public string GenState { get; set; }
+        public string GenZip { get; set; }
+
         public List<Guid> ClientIDs { get; set; }
         public float MarginPctPreference { get; set; }
         public float MarginAmtPreference { get; set; }

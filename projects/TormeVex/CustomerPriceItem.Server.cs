@@ -6,6 +6,9 @@ namespace TormeVex
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class CustomerPriceItem
     {
+        public string TieredThresholdType { get; set; }
+        public string Type { get; set; }
+
         public int ID { get; set; }
         public bool ManuallyApplied { get; set; }
         public DateTime StartDate { get; set; }

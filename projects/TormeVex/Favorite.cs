@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class Favorite
     {
+        public bool UserAction { get; set; }
+
         public int FavoriteID { get; set; }
         public Guid UserID { get; set; }
         public Guid ClientID { get; set; }

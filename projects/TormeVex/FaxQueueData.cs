@@ -4,6 +4,10 @@ namespace TormeVex
 {
     public class FaxQueueData
     {
+        public string FileAndPath { get; set; }
+        public string EmailBody { get; set; }
+        public string FaxQueueSecondaryList { get; set; }
+
         public Guid ID { get; set; }
         public byte[] FaxData { get; set; }
         public bool FaxDataIsZipped { get; set; }

@@ -4,6 +4,9 @@ namespace TormeVex
 {
     public class FunctionRemotingMessageLogSearch
     {
+        public int MaxRecords { get; set; }
+        public string MethodName { get; set; }
+
         public DateTime StartDate { get; set; }
         public DateTime StopDate { get; set; }
         public int TokenID { get; set; }

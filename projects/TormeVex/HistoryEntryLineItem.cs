@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class HistoryEntryLineItem
     {
+        public string LineItemHistoryType { get; set; }
+
         public Quotation.HistoryAction HistoryAction { get; set; }
         public string Note { get; set; }
         public Guid ID { get; set; }

@@ -4,6 +4,9 @@ namespace TormeVex
 {
     public class InstallationCharge
     {
+        public List<TormeVex.InstallationRange> MaterialRanges { get; set; }
+        public List<TormeVex.InstallationRange> LaborRanges { get; set; }
+
         public int ChargeID { get; set; }
         public string ChargeName { get; set; }
         public int CategoryID { get; set; }

@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class LineItemHistory
     {
+        public string History { get; set; }
+
         public bool Canceled { get; set; }
         public Guid LineItemID { get; set; }
         public int LineNumber { get; set; }

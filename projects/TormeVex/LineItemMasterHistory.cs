@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class LineItemMasterHistory
     {
+        public string History { get; set; }
+
         public int LineNumberForDisplay { get; set; }
 
         public bool AllLinesCanceled { get; set; }

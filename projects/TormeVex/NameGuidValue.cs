@@ -1,6 +1,12 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class NameGuidValue
     {
+        public Guid ID { get; set; }
+        public string Name { get; set; }
+        public double Value { get; set; }
+
     }
 }

@@ -4,6 +4,9 @@ namespace TormeVex
 {
     public class PKTest
     {
+        public double DealerPrice { get; set; }
+        public string DealerDiscounts { get; set; }
+
         public int PKTestID { get; set; }
         public string Name { get; set; }
         public double Price { get; set; }

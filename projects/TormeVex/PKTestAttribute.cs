@@ -1,6 +1,12 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class PKTestAttribute
     {
+        public string Name { get; set; }
+        public double Value { get; set; }
+        public int LineItemNumber { get; set; }
+
     }
 }

@@ -1,6 +1,17 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class PKTestSessionClientResult
     {
+        public Guid SessionID { get; set; }
+        public Guid TestCaseID { get; set; }
+        public Guid ClientID { get; set; }
+        public decimal? Price { get; set; }
+        public bool IsAvailable { get; set; }
+        public string Message { get; set; }
+        public string PriceMods { get; set; }
+        public string Attributes { get; set; }
+
     }
 }

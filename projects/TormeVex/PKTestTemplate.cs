@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class PKTestTemplate
     {
+        public List<TormeVex.PKConformanceRules.PKConformanceRule> DatabaseConformanceRules { get; set; }
+
         public int ID { get; set; }
         public string Name { get; set; }
         public Guid RunAsUser { get; set; }

@@ -1,7 +1,7 @@
 namespace TormeVex
 {
     /// <summary>One difference a PK test found between a line's QA snapshots.</summary>
-    public class PKTestingQAError
+    public partial class PKTestingQAError
     {
     }
 }

@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class PricingProfile
     {
+        public List<TormeVex.PricingProfileAssociation> ProfileAssociations { get; set; }
+
         public int ProfileID { get; set; }
         public string Name { get; set; }
         public DateTime StartDate { get; set; }

@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class PricingProfileAssociation
     {
+        public string AssociationType { get; set; }
+
         public Guid AssociationID { get; set; }
 
 

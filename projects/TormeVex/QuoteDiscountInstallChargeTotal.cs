@@ -1,6 +1,13 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class QuoteDiscountInstallChargeTotal
     {
+        public Guid LineItemID { get; set; }
+        public Guid ItemID { get; set; }
+        public string CustomerPriceDiscount { get; set; }
+        public string DealerPriceDiscount { get; set; }
+
     }
 }

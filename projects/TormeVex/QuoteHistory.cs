@@ -1,6 +1,10 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class QuoteHistory
     {
+        public string History { get; set; }
+
     }
 }

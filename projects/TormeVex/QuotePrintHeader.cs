@@ -4,6 +4,9 @@ namespace TormeVex
 {
     public class QuotePrintHeader
     {
+        public List<System.Guid> RelatedUsers { get; set; }
+        public string Action { get; set; }
+
         public Guid QuotePrintHeaderID { get; set; }
         public string RealName { get; set; }
         public string FormattedAddressInfomation { get; set; }

@@ -4,6 +4,9 @@ namespace TormeVex
 {
     public class QuoteShippingInfo
     {
+        public string MobilePhone { get; set; }
+        public string Email { get; set; }
+
         public string Name { get; set; }
         public string Address1 { get; set; }
         public string Address2 { get; set; }

@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class QuoteWarrantyInfo
     {
+        public List<TormeVex.QuoteWarrantyLineItem> LineItems { get; set; }
+
         public bool ContainsData { get; set; }
 
         public int ID { get; set; }

@@ -1,6 +1,10 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
     public class SavePKTestSessionTestCaseInputParam
     {
+        public List<TormeVex.PKTestSessionTestCase> TestSessionTestCases { get; set; }
+
     }
 }

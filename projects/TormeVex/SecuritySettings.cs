@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class SecuritySettings
     {
+        public double Value { get; set; }
+
         public Guid SecuritySettingID { get; set; }
         public Guid ApplicationID { get; set; }
         public string SecurityName { get; set; }

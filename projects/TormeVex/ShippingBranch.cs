@@ -4,6 +4,16 @@ namespace TormeVex
 {
     public class ShippingBranch
     {
+        public string Address1 { get; set; }
+        public string Address2 { get; set; }
+        public string City { get; set; }
+        public string State { get; set; }
+        public string Zip { get; set; }
+        public string Phone { get; set; }
+        public string Fax { get; set; }
+        public string Email { get; set; }
+        public bool IsActive { get; set; }
+
         public Guid ParentBranchID { get; set; }
 
 

@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class SqlParameterInfo
     {
+        public double Value { get; set; }
+
         public System.Data.SqlDbType Type { get; set; }
         public string Name { get; set; }
 

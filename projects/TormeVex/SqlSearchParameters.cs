@@ -4,6 +4,10 @@ namespace TormeVex
 {
     public class SqlSearchParameters
     {
+        public bool UserID { get; set; }
+        public List<TormeVex.SqlParameterInfo> SqlParameters { get; set; }
+        public string OrderByClause { get; set; }
+
         public int MaxNumberOfResults { get; set; }
         public bool SearchArchive { get; set; }
         public bool ShowAggregateQuoteStatuses { get; set; }

@@ -4,6 +4,9 @@ namespace TormeVex
 {
     public class TemplateInfo
     {
+        public List<TormeVex.TemplateInfo> Options { get; set; }
+        public static string CompareTemplatesByQuoteName { get; set; }
+
         public clsTemplate Template { get; set; }
         public string QuoteName { get; set; }
 

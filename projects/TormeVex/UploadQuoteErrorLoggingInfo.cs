@@ -4,6 +4,10 @@ namespace TormeVex
 {
     public class UploadQuoteErrorLoggingInfo
     {
+        public Guid MachineID { get; set; }
+        public bool UserID { get; set; }
+        public int ApplicationVersion { get; set; }
+
         public NameGuidValues QuoteInfo { get; set; }
 
 

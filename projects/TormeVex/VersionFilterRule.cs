@@ -4,6 +4,9 @@ namespace TormeVex
 {
     public class VersionFilterRule
     {
+        public List<System.Guid> ClientIds { get; set; }
+        public List<System.Guid> ClientGroupingIds { get; set; }
+
         public int RuleID { get; set; }
         public bool AllClients { get; set; }
         public int BrandVersion { get; set; }

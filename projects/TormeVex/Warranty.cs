@@ -4,6 +4,10 @@ namespace TormeVex
 {
     public class Warranty
     {
+        public Guid ID { get; set; }
+        public string Name { get; set; }
+        public string Code { get; set; }
+
         public bool ForAllClients { get; set; }
         public bool Deleted { get; set; }
 

@@ -4,6 +4,13 @@ namespace TormeVex
 {
     public class WarrantyLength
     {
+        public Guid ID { get; set; }
+        public Guid WarrantyID { get; set; }
+        public string Length { get; set; }
+        public DateTime StartDate { get; set; }
+        public DateTime StopDate { get; set; }
+        public string Status { get; set; }
+
         public bool Deleted { get; set; }
 
     }

@@ -6,6 +6,16 @@ namespace ZALDETIA.ApplicationConfiguration
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class clsApplicationConfiguration
     {
+        public string CommentRoomFieldTitle { get; set; }
+        public string IncludeIncompletePaymentsInTotals { get; set; }
+        public List<string> DuplicateClientCheckFields { get; set; }
+        public string AddressReplaceTextForBilling { get; set; }
+        public string CustomStoredProcedureToExecuteOnProjectSQLSave { get; set; }
+        public string QuoteArchiveSearchFields { get; set; }
+        public string SeparationMode { get; set; }
+        public string BrandFilter { get; set; }
+        public string LineItemNotesFieldForReleaseScreensShippingInstructions { get; set; }
+
         public bool GenerateLineItemHistoryForChildLines { get; set; }
         public string InstallationChargeLabel { get; set; }
         public bool GenerateLineItemHistoryForNumbersLessThanZero { get; set; }

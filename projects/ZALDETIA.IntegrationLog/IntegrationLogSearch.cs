@@ -4,6 +4,10 @@ namespace ZALDETIA.IntegrationLog
 {
     public class IntegrationLogSearch
     {
+        public string IntegrationLogType { get; set; }
+        public string Message { get; set; }
+        public int QuoteNumber { get; set; }
+
         public DateTime CreationDateEnd { get; set; }
         public DateTime CreationDateStart { get; set; }
         public int Source { get; set; }

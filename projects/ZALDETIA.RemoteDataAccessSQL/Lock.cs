@@ -4,6 +4,11 @@ namespace ZALDETIA.IDataAccess
 {
     public class Lock
     {
+        public bool UserID { get; set; }
+        public bool UserName { get; set; }
+        public DateTime AcquiredDate { get; set; }
+        public Guid ID { get; set; }
+
         public int Type { get; set; }
         public int RuleListID { get; set; }
 

@@ -4,6 +4,9 @@ namespace TormeVex.CentralizedProductFiltering
 {
     public class CentralizedProductFilterRule
     {
+        public List<System.Guid> ClientGroupingIds { get; set; }
+        public List<System.Guid> ClientIds { get; set; }
+
         public CentralizedProductFilteringActions ActionType { get; set; }
 
 

@@ -4,6 +4,8 @@ namespace TormeVex.CentralizedProductFiltering
 {
     public class CentralizedProductFilterRuleSet
     {
+        public int VersionNumber { get; set; }
+
         public int BrandId { get; set; }
 
     }

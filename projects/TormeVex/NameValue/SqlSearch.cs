@@ -4,6 +4,8 @@ namespace TormeVex.NameValue
 {
     public class SqlSearch
     {
+        public string Search { get; set; }
+
         public string FieldName { get; set; }
         public System.Type FieldType { get; set; }
 

@@ -1,6 +1,10 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex.Quotation
 {
     public class DisplayFieldMetaData
     {
+        public string FieldType { get; set; }
+
     }
 }

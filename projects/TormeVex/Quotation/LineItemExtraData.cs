@@ -3,7 +3,7 @@ using TormeVex.NameValue;
 namespace TormeVex.Quotation
 {
     /// <summary>A line item's extra data: its named extra fields.</summary>
-    public class LineItemExtraData
+    public partial class LineItemExtraData
     {
         public clsNameValueList ExtraFields { get; } = new clsNameValueList();
     }

@@ -1,6 +1,10 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex.Quotation
 {
     public class LineItemMetaData
     {
+        public string LineItemObject { get; set; }
+
     }
 }

@@ -3,7 +3,7 @@ using System;
 namespace TormeVex.Quotation
 {
     /// <summary>A warranty on a line item; DateTime.MinValue as expiration means it never expires.</summary>
-    public class LineItemWarranty
+    public partial class LineItemWarranty
     {
         public DateTime ExpirationDate { get; set; }
         public string Notes { get; set; }

@@ -6,6 +6,8 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class QuoteAttachmentBase
     {
+        public List<TormeVex.SignedDocumentSignature> Signatures { get; set; }
+
         public QuoteAttachmentType AttachmentType { get; set; }
         public QuoteAttachmentSource AttachmentSource { get; set; }
         public QuoteAttachmentAccessScope AccessScope { get; set; }

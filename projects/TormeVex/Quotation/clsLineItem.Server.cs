@@ -6,6 +6,20 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class clsLineItem
     {
+        public double CalculatePrice { get; set; }
+        public string Limitations { get; set; }
+        public bool LockOutServiceFlag { get; set; }
+        public bool MaximumQtyEnabled { get; set; }
+        public string PackageSeparate { get; set; }
+        public string TotalSurtaxAmt { get; set; }
+        public List<TormeVex.Quotation.AppliedCustomerPromotion> AppliedCustomerPromotions { get; set; }
+        public string DealerFreightTaxable { get; set; }
+        public string DealerHandlingTaxable { get; set; }
+        public string DealerMiscTaxable { get; set; }
+        public string SpecialOrderApprovalSaved { get; set; }
+        public List<TormeVex.NameValue.DiscountCode> DiscountCodes { get; set; }
+        public List<TormeVex.NameValue.clsNameValueVisible> PricingModifiers { get; set; }
+
         public AssemblyTypes AssemblyType { get; set; }
         public LineItemRetentionList Retentions { get; set; }
         public LineItemHeldItemList HeldItems { get; set; }

@@ -6,6 +6,14 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class clsLineItemMaster
     {
+        public string LastPKUpdateSkipStatus { get; set; }
+        public bool ReorderFlag { get; set; }
+        public string Rejected { get; set; }
+        public string VendorIndependentPricing { get; set; }
+        public Guid IntegrationID { get; set; }
+        public string SKUIdentifier { get; set; }
+        public string OldSKUIdentifier { get; set; }
+
         public int NumberForDisplay { get; set; }
         public string OriginalUnitConfigurationHashCode { get; set; }
 

@@ -6,6 +6,26 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class clsQuotation
     {
+        public List<TormeVex.QuoteDiscount> QuoteDiscounts { get; set; }
+        public string ConstructionSubType { get; set; }
+        public string ConstructionType { get; set; }
+        public string DisclaimerPreference { get; set; }
+        public string FreightPctPreference { get; set; }
+        public string FreightTaxablePreference { get; set; }
+        public string LaborAmtPreference { get; set; }
+        public string LaborPctPreference { get; set; }
+        public string LaborTaxablePreference { get; set; }
+        public string MarginAmtPreference { get; set; }
+        public string MarginPctPreference { get; set; }
+        public string FreightAmtPreference { get; set; }
+        public string Tax1Preference { get; set; }
+        public string Tax2Preference { get; set; }
+        public string CPCMarginAmtPreference { get; set; }
+        public string CPCMarginPctPreference { get; set; }
+        public DateTime? EffectiveDate { get; set; }
+        public List<TormeVex.Quotation.clsLineItemMaster> LineItemMasterListToDelete { get; set; }
+        public string SpecialOrderAttachmentFileNameMulti { get; set; }
+
         public SpecialOrderWorkStatuses SpecialOrderWorkStatus { get; set; }
         public SiteMeasurementStatuses SiteMeasurementStatus { get; set; }
         public Opportunity Opportunity { get; set; }

@@ -4,6 +4,9 @@ namespace WeltaRia.WebCommon
 {
     public class ClientData
     {
+        public string CreditCardNumber { get; set; }
+        public string Installation { get; set; }
+
         public int InvoiceMethod { get; set; }
         public int OrderAckType { get; set; }
         public string BillCounty { get; set; }

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace TormeVex
 {
     /// <summary>Notifications, each with the notifications it triggers.</summary>
-    public class NotificationList : List<Notification>
+    public partial class NotificationList : List<Notification>
     {
         /// <summary>Removes the notification from this list or, where it was triggered, from its parent's list.</summary>
         public bool RemoveNotification(Notification oNote)

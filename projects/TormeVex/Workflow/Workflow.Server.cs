@@ -6,6 +6,10 @@ namespace TormeVex
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class Workflow
     {
+        public List<int> OrderTypes { get; set; }
+        public List<int> BusinessSegments { get; set; }
+        public List<System.Guid> Clients { get; set; }
+
         public int ParentID { get; set; }
         public bool EmailSubmitter { get; set; }
         public bool IsCustomProcessWF { get; set; }

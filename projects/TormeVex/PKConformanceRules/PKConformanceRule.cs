@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace TormeVex.PKConformanceRules
 {
     /// <summary>A conformance rule's definition: its numeric parameters by name.</summary>
-    public class PKConformanceRule
+    public partial class PKConformanceRule
     {
         public Dictionary<string, decimal> Parameters { get; set; } = new Dictionary<string, decimal>();
     }

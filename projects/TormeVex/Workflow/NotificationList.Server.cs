@@ -1,0 +1,11 @@
+using System;
+using System.Collections.Generic;
+
+namespace TormeVex
+{
+    /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
+    public partial class NotificationList
+    {
+        public static DateTime CompareByNotificationsTargetDate { get; set; }
+    }
+}
