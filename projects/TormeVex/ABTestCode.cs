@@ -6,9 +6,10 @@ namespace TormeVex
     {
         public string Code { get; set; }
         public string ActionCode { get; set; }
+        public ABTestGroup TestGroup { get; set; }
+        public ABTestGroupReason Reason { get; set; }
 
-        public int Group { get; set; }
-        public int Reason { get; set; }
+        public ABTestGroup Group { get { return TestGroup; } set { TestGroup = value; } }
 
 
     }

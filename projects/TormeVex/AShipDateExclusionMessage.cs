@@ -4,6 +4,15 @@ namespace TormeVex
 {
     public class AShipDateExclusionMessage
     {
+        public ShipDateExclusionTypes ExclusionType { get; set; }
+        public List<Guid> LineItemIDs { get; set; } = new List<Guid>();
+
+        /// <summary>Reads the message's own fields from the XML its type stores.</summary>
+        public void LoadExtendedSerialization(string xml)
+        {
+            ModelData.FromXml(this, xml);
+        }
+
         public long ID { get; set; }
 
 

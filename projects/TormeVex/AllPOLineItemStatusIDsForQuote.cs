@@ -1,6 +1,10 @@
+using System.Collections.Generic;
+using System;
 namespace TormeVex
 {
-    public class AllPOLineItemStatusIDsForQuote
+    public class AllPOLineItemStatusIDsForQuote : List<POLineItemStatusCodeIDs>
     {
+
+
     }
 }

@@ -4,6 +4,13 @@ namespace TormeVex
 {
     public class BraberenView
     {
+        public BraberenViewTypes ViewType { get; set; }
+
+        public static BraberenView CreateDefaultView(BraberenViewTypes viewType)
+        {
+            return new BraberenView { ViewType = viewType };
+        }
+
         public int ViewID { get; set; }
         public string Name { get; set; }
         public string Description { get; set; }

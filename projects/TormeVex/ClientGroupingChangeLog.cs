@@ -4,6 +4,16 @@ namespace TormeVex
 {
     public class ClientGroupingChangeLog
     {
+        public void LoadXml(string xml)
+        {
+            ModelData.FromXml(this, xml);
+        }
+
+        public string GetXml()
+        {
+            return ModelData.ToXml(this);
+        }
+
         public ClientGroupingChangeHierarchyDetailsList AddedHierarchyDetails { get; set; }
         public ClientGroupingChangeHierarchyDetailsList DeletedHierarchyDetails { get; set; }
         public ClientGroupingChangeStoreDetailsList AddedStores { get; set; }

@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System;
 using System.Xml;
 using TormeVex.NameValue;
@@ -7,6 +8,19 @@ namespace TormeVex
     /// <summary>The client a configurator works for, written as one clientinfo element.</summary>
     public partial class ClientInfo
     {
+        private readonly string[] m_sExtraFields = new string[25];
+
+        /// <summary>The client's extra field number index (1 to 25).</summary>
+        public string get_ExtraField(int index)
+        {
+            return m_sExtraFields[index - 1];
+        }
+
+        public void set_ExtraField(int index, string value)
+        {
+            m_sExtraFields[index - 1] = value;
+        }
+
         public Guid ClientID { get; set; }
         public string IntegrationID { get; set; }
         public string IntegrationID2 { get; set; }

@@ -4,6 +4,11 @@ namespace TormeVex
 {
     public class ClientToPKVendorClientData
     {
+        public bool HasEmptyIDs()
+        {
+            return PKVendorID == 0 || PKVendorClientID == Guid.Empty;
+        }
+
         public int PKVendorID { get; set; }
         public Guid PKVendorClientID { get; set; }
         public string PKVendorClientName { get; set; }

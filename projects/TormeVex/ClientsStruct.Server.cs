@@ -6,6 +6,11 @@ namespace TormeVex
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class ClientsStruct
     {
+        public void LoadSerialization(string xml)
+        {
+            ModelData.FromXml(this, xml);
+        }
+
         public string DiscountCodes { get; set; }
         public string CustomerListPriceCodes { get; set; }
         public List<TormeVex.Preferences.clsPreferences> ConfiguratorPreferences { get; set; }

@@ -2,8 +2,10 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex
 {
-    public class Favorites
+    public class Favorites : List<Favorite>
     {
+
+
         public int Count { get; set; }
 
     }

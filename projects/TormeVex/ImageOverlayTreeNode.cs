@@ -4,6 +4,13 @@ namespace TormeVex
 {
     public class ImageOverlayTreeNode
     {
+        public InTreeTypes TreeType { get; set; }
+
+        public void SetTreeType(InTreeTypes treeType)
+        {
+            TreeType = treeType;
+        }
+
         public int ID { get; set; }
         public string ImageLocation { get; set; }
         public DateTime StartDate { get; set; }

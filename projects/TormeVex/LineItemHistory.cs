@@ -1,14 +1,13 @@
 using System;
-using System.Collections.Generic;
+
 namespace TormeVex
 {
+    /// <summary>A line item's history snapshot within its line item master's.</summary>
     public class LineItemHistory
     {
-        public string History { get; set; }
-
-        public bool Canceled { get; set; }
         public Guid LineItemID { get; set; }
         public int LineNumber { get; set; }
-
+        public bool Canceled { get; set; }
+        public HistoryGroups History { get; } = new HistoryGroups();
     }
 }

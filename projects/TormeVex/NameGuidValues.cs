@@ -2,8 +2,10 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex
 {
-    public class NameGuidValues
+    public class NameGuidValues : List<NameGuidValue>
     {
+
+
         public int Count { get; set; }
 
     }

@@ -4,6 +4,11 @@ namespace TormeVex
 {
     public class PaymentInformation
     {
+        public bool HaveData()
+        {
+            return ModelData.HasData(this);
+        }
+
         public DateTime PaymentDate { get; set; }
         public float Amount { get; set; }
         public float DiscountPercentage { get; set; }

@@ -1,6 +1,10 @@
+using System.Collections.Generic;
+using System;
 namespace TormeVex
 {
-    public class PricingProfiles
+    public class PricingProfiles : List<PricingProfile>
     {
+
+
     }
 }

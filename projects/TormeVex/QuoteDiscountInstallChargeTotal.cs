@@ -4,6 +4,11 @@ namespace TormeVex
 {
     public class QuoteDiscountInstallChargeTotal
     {
+        public bool HasValue()
+        {
+            return ModelData.HasData(this);
+        }
+
         public Guid LineItemID { get; set; }
         public Guid ItemID { get; set; }
         public string CustomerPriceDiscount { get; set; }

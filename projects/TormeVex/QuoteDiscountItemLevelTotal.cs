@@ -4,6 +4,11 @@ namespace TormeVex
 {
     public class QuoteDiscountItemLevelTotal
     {
+        public bool HasValue()
+        {
+            return ModelData.HasData(this);
+        }
+
         public Guid ItemID { get; set; }
         public string QuoteDiscountItemLevelTotalType { get; set; }
         public string CustomerPriceDiscount { get; set; }

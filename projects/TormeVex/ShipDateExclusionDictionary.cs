@@ -2,8 +2,10 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex
 {
-    public class ShipDateExclusionDictionary
+    public class ShipDateExclusionDictionary : Dictionary<DateTime, ShipDateExclusionMessageList>
     {
+
+
         public List<TormeVex.ShipDateExclusionMessageList> Values { get; set; }
 
     }

@@ -1,6 +1,10 @@
+using System.Collections.Generic;
+using System;
 namespace TormeVex
 {
-    public class TouchQuoteProductCategories
+    public class TouchQuoteProductCategories : List<Quotation.TouchQuoteProductCategory>
     {
+
+
     }
 }

@@ -4,6 +4,12 @@ namespace TormeVex
 {
     public class WarrantyLength
     {
+        /// <summary>Takes the values of the columns named as its properties.</summary>
+        public void SetData(System.Data.IDataRecord record)
+        {
+            ModelData.Fill(this, record);
+        }
+
         public Guid ID { get; set; }
         public Guid WarrantyID { get; set; }
         public string Length { get; set; }

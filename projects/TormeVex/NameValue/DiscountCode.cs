@@ -4,6 +4,23 @@ namespace TormeVex.NameValue
 {
     public class DiscountCode
     {
+        private readonly List<string> m_lPricingModifiers = new List<string>();
+
+        public void AddPricingModifier(string pricingModifier)
+        {
+            m_lPricingModifiers.Add(pricingModifier);
+        }
+
+        public int GetPricingModifiersCount()
+        {
+            return m_lPricingModifiers.Count;
+        }
+
+        public IEnumerable<string> GetPricingModifiers()
+        {
+            return m_lPricingModifiers;
+        }
+
         public Guid ID { get; set; }
         public string Name { get; set; }
         public string Description { get; set; }

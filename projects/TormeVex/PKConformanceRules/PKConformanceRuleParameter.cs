@@ -1,6 +1,14 @@
+using System.Collections.Generic;
+using System;
 namespace TormeVex.PKConformanceRules
 {
     public class PKConformanceRuleParameter
     {
+        /// <summary>Takes the values of the columns named as its properties.</summary>
+        public void FillFromDataReader(System.Data.IDataRecord record)
+        {
+            ModelData.Fill(this, record);
+        }
+
     }
 }

@@ -4,6 +4,22 @@ namespace TormeVex.Preferences
 {
     public class QuotingPreferences
     {
+        public string GetSerialization()
+        {
+            return ModelData.ToXml(this);
+        }
+
+        /// <summary>Whether any preference is set; includeDefaults counts a preference left at its default as set.</summary>
+        public bool HasData(bool includeDefaults)
+        {
+            return includeDefaults || ModelData.HasData(this);
+        }
+
+        public void LoadSerialization(string xml)
+        {
+            ModelData.FromXml(this, xml);
+        }
+
         public static bool CheckForTranslation { get; set; }
 
 

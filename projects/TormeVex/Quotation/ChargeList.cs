@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 
 namespace TormeVex.Quotation
@@ -5,6 +6,13 @@ namespace TormeVex.Quotation
     /// <summary>A line item's installation charges and their dealer and customer totals.</summary>
     public partial class ChargeList : List<Charge>
     {
+        public ChargeList Clone()
+        {
+            ChargeList copy = new ChargeList();
+            copy.AddRange(this);
+            return copy;
+        }
+
         /// <summary>Sum of the charges' dealer extended prices, set by ComputePricing.</summary>
         public decimal DealerTotal { get; private set; }
         /// <summary>Sum of the charges' customer extended prices, set by ComputePricing.</summary>

@@ -4,7 +4,7 @@ namespace TormeVex.Quotation
 {
     public class DisplayFieldMetaData
     {
-        public string FieldType { get; set; }
+        public ProjectTreeFieldType FieldType { get; set; }
 
     }
 }

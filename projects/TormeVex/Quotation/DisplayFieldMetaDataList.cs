@@ -4,5 +4,10 @@ namespace TormeVex.Quotation
 {
     public class DisplayFieldMetaDataList : List<DisplayFieldMetaData>
     {
+        public bool ContainsType(ProjectTreeFieldType fieldType)
+        {
+            return Exists(field => field.FieldType == fieldType);
+        }
+
     }
 }

@@ -6,6 +6,11 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class clsPOLineItem
     {
+        public bool HaveData()
+        {
+            return ModelData.HasData(this);
+        }
+
         public bool IntegrationStatus1 { get; set; }
         public bool IntegrationStatus2 { get; set; }
         public bool Invoiced { get; set; }

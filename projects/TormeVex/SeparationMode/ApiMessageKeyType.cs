@@ -3,6 +3,11 @@ namespace TormeVex.SeparationMode
     /// <summary>The kind of record an ApiMessageQueue row's KeyValue names.</summary>
     public enum ApiMessageKeyType
     {
+        ClientContactClient,
+        PayTerms,
+        ClientTaxCode,
+        Discounts2Clients,
+
         DiscountCode,
         Discount2Client,
         Discounts2ClientsShipAddresses,

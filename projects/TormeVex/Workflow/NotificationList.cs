@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 
 namespace TormeVex
@@ -5,6 +6,30 @@ namespace TormeVex
     /// <summary>Notifications, each with the notifications it triggers.</summary>
     public partial class NotificationList : List<Notification>
     {
+        /// <summary>Moves each notification whose ParentID is another's NotificationID under that one.</summary>
+        public void BuildTree()
+        {
+            foreach (Notification child in ToArray())
+            {
+                Notification parent = Find(n => n != child && n.NotificationID == child.ParentID);
+                if (child.ParentID != Guid.Empty && parent != null)
+                {
+                    Remove(child);
+                    parent.NotificationList.Add(child);
+                }
+            }
+        }
+
+        /// <summary>Brings every child notification up into this list, so that the list holds them all.</summary>
+        public void UnbuildTree()
+        {
+            for (int i = 0; i < Count; i++)
+            {
+                AddRange(this[i].NotificationList);
+                this[i].NotificationList.Clear();
+            }
+        }
+
         /// <summary>Removes the notification from this list or, where it was triggered, from its parent's list.</summary>
         public bool RemoveNotification(Notification oNote)
         {

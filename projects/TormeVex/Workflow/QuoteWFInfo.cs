@@ -10,6 +10,18 @@ namespace TormeVex
     /// </summary>
     public partial class QuoteWFInfo
     {
+        /// <summary>Points each link's tasks at the quote's task objects with the same IDs.</summary>
+        public void UpdateLinks()
+        {
+            foreach (QuoteWFLink link in TaskLinks)
+            {
+                if (link.ParentTask != null)
+                    link.ParentTask = Tasks.Find(t => t.TaskID == link.ParentTask.TaskID) ?? link.ParentTask;
+                if (link.ChildTask != null)
+                    link.ChildTask = Tasks.Find(t => t.TaskID == link.ChildTask.TaskID) ?? link.ChildTask;
+            }
+        }
+
         public Guid QuoteID { get; set; }
         public string QuoteNumber { get; set; }
         /// <summary>The quote's client, whose licence holds the unavailable dates.</summary>

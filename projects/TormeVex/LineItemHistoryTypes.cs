@@ -1,0 +1,11 @@
+namespace TormeVex
+{
+    public enum LineItemHistoryTypes
+    {
+        AddModify,
+        BasedOnItem,
+        LineItem,
+        LineItemMaster,
+        LineItemSummary,
+    }
+}

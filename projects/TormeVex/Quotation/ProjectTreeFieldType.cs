@@ -1,0 +1,12 @@
+namespace TormeVex.Quotation
+{
+    public enum ProjectTreeFieldType
+    {
+        CompanyId,
+        CompanyName,
+        CreatedDate,
+        LastServerUpdate,
+        PONumber,
+        ShipToName,
+    }
+}

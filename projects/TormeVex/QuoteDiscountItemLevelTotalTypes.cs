@@ -1,0 +1,7 @@
+namespace TormeVex
+{
+    public enum QuoteDiscountItemLevelTotalTypes
+    {
+        LineItem,
+    }
+}

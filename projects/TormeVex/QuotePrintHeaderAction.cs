@@ -1,0 +1,9 @@
+namespace TormeVex
+{
+    public enum QuotePrintHeaderAction
+    {
+        Added,
+        Deleted,
+        Modified,
+    }
+}

@@ -1,0 +1,8 @@
+namespace TormeVex
+{
+    public enum WorkflowStatusType
+    {
+        ProjectStatus,
+        QuoteStatus,
+    }
+}

@@ -1,0 +1,7 @@
+namespace ZALDETIA.IntegrationLog
+{
+    public enum IntegrationLogTypeSearch
+    {
+        ALL,
+    }
+}
