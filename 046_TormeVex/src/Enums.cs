@@ -9,14 +9,18 @@ namespace TormeVex
     public enum AccessoryManagementType
     {
         AccessoryManagement = 0,
-        LineItemManagedAccessoryInformation = 1
+        LineItemManagedAccessoryInformation = 1,
+        Manual,
+        Automatic,
     }
 
     public enum ActiveReportLayoutType
     {
         ActiveReportsTwo = 0,
 
-        ActiveReportsNine = 1
+        ActiveReportsNine = 1,
+        Default,
+        Responsive,
     }
 
     public enum AdditionalDisplayRows
@@ -81,7 +85,14 @@ namespace TormeVex
         ArchiveCalnovio = 3,
         ArchiveTrackpoint = 4,
         Calnovio = 5,
-        Trackpoint = 6
+        Trackpoint = 6,
+        eFENMEROArchive,
+        eArchiveQuote,
+        eArchiveScans,
+        eArchiveProductStructure,
+        eActiveQuote,
+        eActiveScans,
+        eSubProductStructures,
     }
     public enum ArchiveRecordCountSource
     {
@@ -284,7 +295,10 @@ namespace TormeVex
         All = 0,
         Active = 1,
         Inactive = 2,
-        NonDeleted = 3
+        NonDeleted = 3,
+        ActiveInactive,
+        ActiveOnly,
+        InactiveOnly,
     }
 
     /// <summary>
@@ -308,7 +322,18 @@ namespace TormeVex
         /// None is a real bit (2048), not 0, so testing for it with HasFlag or equality needs that
         /// bit set; a value of 0 means no flags at all.
         /// </summary>
-        None = 1 << 11 // 2048
+        None = 1 << 11, // 2048
+        ClientGroupImportLog = 1 << 12, // 4096
+        GroupNameUpdated = RenamedGroup,
+        GroupTypeUpdated = ChangedGroupType,
+        ExcludeFromVendorExportChanged = ChangedExcludeFromVendor,
+        GroupRestoredForm = AddedBackGroup,
+        GroupDeleted = DeletedGroup,
+        ChildGroupCreated = AddedHierarchyNode,
+        ChildGroupRemoved = DeletedHierarchyNode,
+        StoreAdded = AddedStore,
+        StoreRemoved = DeletedStore,
+        VersionChanged = ChangedGroupVersion,
     }
 
     public enum ClientNoteDefaultingAction
@@ -320,7 +345,9 @@ namespace TormeVex
     public enum ClientNoteTypes
     {
         Normal = 0,
-        Warning = 1
+        Warning = 1,
+        Loss,
+        Win,
     }
 
     public enum ClientTaxCodeGroups
@@ -342,7 +369,9 @@ namespace TormeVex
         Compress = 0,
         Zip = 1,
         StreamingGzip = 2,
-        None = 3
+        None = 3,
+        SharpZipLib,
+        EnabledButNotUsed,
     }
 
 
@@ -396,6 +425,12 @@ namespace TormeVex
         ReadOnly = 18,
         ProductConfigurator360 = 19,
         ChargeLine = 20,
+        UnIdentifiedUnit,
+        PK,
+        MainPriceKit,
+        UnitConfigurator,
+        Unit,
+        WebToPrint,
     }
 
     public enum ContactShippingRequiredField
@@ -434,7 +469,9 @@ namespace TormeVex
     public enum CurrencyCodeTypes
     {
         USD = 0,
-        CDN = 1
+        CDN = 1,
+        USDollar,
+        CanadianDollar,
     }
 
     [System.Flags]
@@ -449,7 +486,11 @@ namespace TormeVex
         /// <summary>
         /// All = ~0 sets every bit (-1), so it also covers any flag added later.
         /// </summary>
-        All = ~0  //~0 is complement of 0 (all bits set)
+        All = ~0, //~0 is complement of 0 (all bits set)
+        ConfiguratorVersion,
+        PKVersion,
+        BrandFilteredPKVersion,
+        WorkingPath,
     }
 
     [System.Flags]
@@ -503,7 +544,17 @@ namespace TormeVex
         LineItemsIdentity = 1,
         LineItemPriceMods = 2,
         LineItemCustomerPriceMods = 3,
-        MD5Hash = 4
+        MD5Hash = 4,
+        ExtendedPricing,
+        CustomerIntegration,
+        LineItemIDInt,
+        LineItems,
+        ConvertLineItemIntToGuid,
+        ConvertPriceModsToGuids,
+        ConvertCustomerPriceModsToGuids,
+        DiscountAmount,
+        MarginAmount,
+        AppliedPromotions,
     }
 
     public enum DelayedReleaseStatus
@@ -522,6 +573,13 @@ namespace TormeVex
     {
         DiscountCodes,
         CustomerListPriceCodes,
+        CompanyDiscounts,
+        Quoting,
+        Retail,
+        Standard,
+        CustomerList,
+        DiscountCode,
+        DiscountCodesAndPriceMatrixCodes,
     }
     
     public enum DiscountTypes { None = 1, Days = 2, Date = 3, EOM = 4 };
@@ -537,7 +595,8 @@ namespace TormeVex
         ClientShipping = 2,
         User = 3,
         ContactBilling = 4,
-        ContactShipping = 5
+        ContactShipping = 5,
+        ShippingAddress,
     }
 
     [System.Flags]
@@ -566,7 +625,8 @@ namespace TormeVex
     {
         High,
         Low,
-        Normal
+        Normal,
+        NORMAL,
     }
 
     /// <summary>
@@ -589,7 +649,7 @@ namespace TormeVex
     /// <summary>
     /// Enabled is 0 through implicit numbering.
     /// </summary>
-    public enum EncryptionStatuses { Enabled, Disabled };
+    public enum EncryptionStatuses { Enabled, Disabled, EncryptionEnabled, Auto, EncryptionDisabled };
 
     public enum ErrorTypes
     {
@@ -600,7 +660,9 @@ namespace TormeVex
     {
         NoChange = 0,
         TrueToFalse = 1,
-        FalseToTrue = 2
+        FalseToTrue = 2,
+        IsFlaggedForExcludeFromVendorExport,
+        IsRemovedFromExcludeFromVendorExport,
     }
 
     public enum ExternalAppLaunchParameter
@@ -657,12 +719,15 @@ namespace TormeVex
         SaveAsFavorite,
         OverwriteFavorite,
         CopyFavorite,
-        DeleteFavorite
+        DeleteFavorite,
+        Delete,
+        Add,
+        Update,
     }
 
     public enum FaxDataParentIDTypes { Quotes = 0, MPInvoice = 1, MPPO = 2 };
 
-    public enum FaxDataSources { Braberen = 0, Calnovio = 1 };
+    public enum FaxDataSources { Braberen = 0, Calnovio = 1, AutoGenerated };
 
     public enum FaxDataTypes
     {
@@ -672,6 +737,7 @@ namespace TormeVex
         PDF = 0, //Latest Version
         TIFF = 1, //Old Version
         Text = 2, //Latest Version, ASCII Print
+        Unknown,
     };
 
     public enum FaxEmailMethods { Fax = 0, Email = 1, Print = 2, EDI = 3 };
@@ -682,7 +748,9 @@ namespace TormeVex
         Shipping,
         User,
         Configuration,
-        ShippingContact
+        ShippingContact,
+        ShippingAddressContact,
+        ShippingAddress,
     }
 
     public enum FaxStatuses

@@ -18,7 +18,8 @@ namespace TormeVex
         , Part = 25
         , GuidedProductSelection = 30
         , Favorite = 35
-        , BuildMore = 40
+        , BuildMore = 40,
+        None,
     };
     #endregion
 }

@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class ClientGroupingChangeLog
     {
+        public ClientGroupingChangeActionType ClientGroupChangeActionType { get; set; }
+
         public void LoadXml(string xml)
         {
             ModelData.FromXml(this, xml);

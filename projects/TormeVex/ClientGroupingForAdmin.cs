@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class ClientGroupingForAdmin
     {
+        public List<Guid> ClientIDs { get; set; } = new List<Guid>();
+
         public List<System.Guid> ChildGroupingIDs { get; set; }
 
         public Guid ClientGroupingID { get; set; }

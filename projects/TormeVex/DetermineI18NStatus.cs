@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;
 
@@ -9,6 +10,18 @@ namespace WeltaRia
     /// </summary>
     public static class DetermineI18NStatus
     {
+        /// <summary>The type text parameters of the database take: NVarChar when it keeps Unicode text, else VarChar.</summary>
+        public static System.Data.SqlDbType GetVarCharType(string ConnectionString)
+        {
+            return I18NEnabled(ConnectionString) ? System.Data.SqlDbType.NVarChar : System.Data.SqlDbType.VarChar;
+        }
+
+        /// <summary>The prefix of a text literal in the database's SQL: "N" when it keeps Unicode text, else none.</summary>
+        public static string GetStringLiteralPrefix(string ConnectionString)
+        {
+            return I18NEnabled(ConnectionString) ? "N" : string.Empty;
+        }
+
         private static readonly Dictionary<string, bool> m_dicI18NEnabled = new Dictionary<string, bool>();
 
         public static bool I18NEnabled(string ConnectionString)

@@ -1,6 +1,9 @@
+using System.Collections.Generic;
+
 namespace TormeVex
 {
-    public class GlobalSettings
+    /// <summary>The server-wide settings by name.</summary>
+    public class GlobalSettings : Dictionary<string, GlobalSetting>
     {
     }
 }

@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class PricingProfile
     {
+        public Preferences.clsPreferencesList ProfilePreferenceGroups { get; set; } = new Preferences.clsPreferencesList();
+
         public List<TormeVex.PricingProfileAssociation> ProfileAssociations { get; set; }
 
         public int ProfileID { get; set; }

@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System;
 
 namespace TormeVex
@@ -5,6 +6,8 @@ namespace TormeVex
     /// <summary>A payment recorded on a quote.</summary>
     public partial class QuotePayment
     {
+        public CreditCardInformation CreditCardInfo { get; set; } = new CreditCardInformation();
+
         public decimal Amount { get; set; }
         public string Description { get; set; }
         public string IntegrationID { get; set; }

@@ -4,6 +4,12 @@ namespace TormeVex
 {
     public class QuoteShippingInfo
     {
+        /// <summary>Whether any address or contact field is filled.</summary>
+        public bool HasShippingFields()
+        {
+            return ModelData.HasData(this);
+        }
+
         public string MobilePhone { get; set; }
         public string Email { get; set; }
 

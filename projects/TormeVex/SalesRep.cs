@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class SalesRep
     {
+        public double Commission { get; set; }
+
         public Guid SalesRepID { get; set; }
         public string SalesRepCode { get; set; }
         public string RepName { get; set; }

@@ -4,6 +4,10 @@ namespace TormeVex
 {
     public class ShippingBranch
     {
+        public Guid ShippingBranchID { get; set; }
+        public string Name { get; set; }
+        public int CountryID { get; set; }
+
         public string Address1 { get; set; }
         public string Address2 { get; set; }
         public string City { get; set; }

@@ -4,6 +4,13 @@ namespace TormeVex
 {
     public class TemplateInfo
     {
+        public List<Quotation.clsLineItem> LineItems { get; set; } = new List<Quotation.clsLineItem>();
+
+        public void LoadSerialization(string xml)
+        {
+            ModelData.FromXml(this, xml);
+        }
+
         public List<TormeVex.TemplateInfo> Options { get; set; }
         public static string CompareTemplatesByQuoteName { get; set; }
 

@@ -6,6 +6,18 @@ namespace ZALDETIA.ApplicationConfiguration
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class clsApplicationConfiguration
     {
+        /// <summary>Where the archive databases are (null when the configuration names none).</summary>
+        public ArchiveConfiguraton ArchiveConfiguraton { get; set; }
+
+        /// <summary>What the server sends on to the ERP when it saves.</summary>
+        public DataSyncConfiguration DataSyncConfiguration { get; set; } = new DataSyncConfiguration();
+
+        /// <summary>Where unit configurations are kept besides SQL Server (null: SQL Server only).</summary>
+        public UnitConfigurationBlobStorageConfiguration UnitConfigurationBlobStorageConfiguration { get; set; }
+
+        /// <summary>The search fields the sold-to search covers, as the configuration lists them.</summary>
+        public string EnableSoldToSearch { get; set; } = string.Empty;
+
         public string CommentRoomFieldTitle { get; set; }
         public string IncludeIncompletePaymentsInTotals { get; set; }
         public List<string> DuplicateClientCheckFields { get; set; }

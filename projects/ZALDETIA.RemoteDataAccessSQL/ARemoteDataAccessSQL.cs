@@ -22,6 +22,9 @@ namespace ZALDETIA.IDataAccess
         /// <summary>The application configuration handed to Initialize (may be null).</summary>
         public clsApplicationConfiguration AppConfig { get; private set; }
 
+        /// <summary>The server-wide settings read so far, by name; shared by every data access of the process.</summary>
+        protected static GlobalSettings GlobalSettings { get; } = new GlobalSettings();
+
         /// <summary>Whether quotes are saved in the latest database schema version.</summary>
         public bool SwitchToLatestDBSchemaVersion { get; set; }
 

@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System;
 using System.Xml.Linq;
 using WeltaRia.WebCommon;
@@ -8,6 +9,19 @@ namespace TormeVex.ABTesting
     [Serializable]
     public class ABTestDefinition : AWTSBinarySerialization
     {
+        /// <summary>The definitions of the reader's rows, each filled from the columns named as its properties.</summary>
+        public static ABTestDefinitionCollection FillABTestDefinitions(System.Data.IDataReader reader)
+        {
+            ABTestDefinitionCollection definitions = new ABTestDefinitionCollection();
+            while (reader.Read())
+            {
+                ABTestDefinition definition = new ABTestDefinition();
+                ModelData.Fill(definition, reader);
+                definitions.Add(definition);
+            }
+            return definitions;
+        }
+
         private const short m_iBinarySerializeVersion = 1;
 
         public ABTestDefinition() { }

@@ -1,8 +1,18 @@
+using System.Collections.Generic;
+using System;
 namespace TormeVex.NameValue
 {
     /// <summary>The price mod helpers ModGroup calls.</summary>
     public static class Pricing
     {
+        /// <summary>The gross margin in percent of the price over the cost; null when the price is 0.</summary>
+        public static decimal? CalculateGrossMarginFromPrice(decimal price, decimal cost)
+        {
+            if (price == 0)
+                return null;
+            return (price - cost) / price * 100;
+        }
+
         /// <summary>The name of the discount made for a group that had none, e.g. "Custom Discount (Trim)".</summary>
         public static string ModNameCustom(string Grouper)
         {

@@ -6,6 +6,24 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class clsLineItem
     {
+        public LineItemDrawingList AdditionalDrawings { get; set; } = new LineItemDrawingList();
+        public CustomColor CustomColor { get; set; } = new CustomColor();
+        public List<string> LineColors { get; set; } = new List<string>();
+        public TouchQuoteLineItemInformation TouchQuote { get; set; } = new TouchQuoteLineItemInformation();
+        public TouchTimeList TouchTimes { get; set; } = new TouchTimeList();
+        public List<WeltaRia.WebCommon.TwoStepCompanyDiscount> TwoStepCompanyDiscounts { get; set; } = new List<WeltaRia.WebCommon.TwoStepCompanyDiscount>();
+        private System.Drawing.Bitmap m_oImage;
+
+        public void SetImage(System.Drawing.Bitmap image)
+        {
+            m_oImage = image;
+        }
+
+        public System.Drawing.Bitmap GetImage()
+        {
+            return m_oImage;
+        }
+
         public double CalculatePrice { get; set; }
         public string Limitations { get; set; }
         public bool LockOutServiceFlag { get; set; }

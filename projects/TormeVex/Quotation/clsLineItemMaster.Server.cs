@@ -6,6 +6,62 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class clsLineItemMaster
     {
+        public TouchQuoteLineItemMasterInformation TouchQuote { get; set; } = new TouchQuoteLineItemMasterInformation();
+        public List<FENMEROWebViewOpening> ViewOpenings { get; set; } = new List<FENMEROWebViewOpening>();
+        public MyBuildInformation MyBuild { get; set; } = new MyBuildInformation();
+        public ReportValueList ReportValues { get; set; } = new ReportValueList();
+        private System.Drawing.Bitmap m_oImage;
+
+        /// <summary>How many of the master's lines were made by the configurator of that type.</summary>
+        public int ConfiguratorTypeCount(ConfiguratorTypes type)
+        {
+            int count = 0;
+            foreach (clsLineItem line in LineItems)
+            {
+                if (line.ConfiguratorType == type)
+                    count++;
+            }
+            return count;
+        }
+
+        /// <summary>The configurator ID of the master's first line made by the configurator of that type; empty when none is.</summary>
+        public Guid GetConfiguratorID(ConfiguratorTypes type)
+        {
+            foreach (clsLineItem line in LineItems)
+            {
+                if (line.ConfiguratorType == type)
+                    return line.ConfiguratorID;
+            }
+            return Guid.Empty;
+        }
+
+        public void SetImage(System.Drawing.Bitmap image)
+        {
+            m_oImage = image;
+        }
+
+        public System.Drawing.Bitmap GetImage()
+        {
+            return m_oImage;
+        }
+
+        public void SetStopTypeForAll(StopTypeEnum stopType)
+        {
+            foreach (clsLineItem line in LineItems)
+                line.StopType = stopType;
+        }
+
+        /// <summary>Whether any line stops ordering outright.</summary>
+        public bool HasHardStopLimitations()
+        {
+            foreach (clsLineItem line in LineItems)
+            {
+                if (line.StopType == StopTypeEnum.HardStop)
+                    return true;
+            }
+            return false;
+        }
+
         public string LastPKUpdateSkipStatus { get; set; }
         public bool ReorderFlag { get; set; }
         public string Rejected { get; set; }

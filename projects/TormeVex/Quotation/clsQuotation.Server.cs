@@ -6,6 +6,41 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class clsQuotation
     {
+        public OrderVerificationFields OrderVerificationFields { get; set; } = new OrderVerificationFields();
+        public TouchQuoteInformation TouchQuote { get; set; } = new TouchQuoteInformation();
+        public List<LineItemMasterDealerVendor> DealerVendors { get; set; } = new List<LineItemMasterDealerVendor>();
+        public QuoteDiscountTotal QuoteDiscountTotal { get; set; } = new QuoteDiscountTotal();
+        public byte[][] SpecialOrderAttachmentDataMulti { get; set; } = new byte[0][];
+        public ABTestCodeCollection TestCodes { get; set; } = new ABTestCodeCollection();
+        public TemplateInfo TemplateInfo { get; set; } = new TemplateInfo();
+        public List<FENMEROWebViewPhoto> ViewPhotos { get; set; } = new List<FENMEROWebViewPhoto>();
+
+        public void SetTestCodes(ABTestCodeCollection testCodes)
+        {
+            TestCodes = testCodes;
+        }
+
+        /// <summary>The quote's cash deposits; includeIncomplete counts payments not yet completed.</summary>
+        public double CashDepositsTotal(bool includeIncomplete)
+        {
+            double total = 0;
+            if (QuotePayments != null)
+            {
+                foreach (QuotePayment payment in QuotePayments)
+                {
+                    if (includeIncomplete || payment.PaymentStatus != 0)
+                        total += (double)payment.Amount;
+                }
+            }
+            return total;
+        }
+
+        /// <summary>Whether the quote is or was a special order (a special order flag or a status is set).</summary>
+        public bool HasSpecialOrderData()
+        {
+            return SpecialOrderQuote || SpecialOrderQuoteSoft || SpecialOrderApproval || SpecialOrderUserRequestedReview || SpecialOrderStatusID != 0;
+        }
+
         public List<TormeVex.QuoteDiscount> QuoteDiscounts { get; set; }
         public string ConstructionSubType { get; set; }
         public string ConstructionType { get; set; }

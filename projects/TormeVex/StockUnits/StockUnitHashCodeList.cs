@@ -6,6 +6,12 @@ namespace TormeVex.StockUnits
     /// <summary>The hash codes of a stock unit.</summary>
     public class StockUnitHashCodeList : List<StockUnitHashCode>
     {
+        /// <summary>The hash code made by that method; null when there is none.</summary>
+        public StockUnitHashCode FindByHashingMethod(StockUnitHashMethods method)
+        {
+            return Find(hashCode => hashCode.HashMethod == method);
+        }
+
         public void LoadSerialization(string xml)
         {
             ModelData.FromXml(this, xml);

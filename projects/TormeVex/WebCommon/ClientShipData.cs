@@ -4,6 +4,10 @@ namespace WeltaRia.WebCommon
 {
     public class ClientShipData
     {
+        /// <summary>The ship address's extra fields 1 to 25 (index 0 to 24).</summary>
+        public string[] ExtraFields { get; set; } = new string[25];
+        public double PriceAdjustmentFactor { get; set; }
+
         public Guid ID { get; set; }
         public Guid ClientID { get; set; }
         public string County { get; set; }

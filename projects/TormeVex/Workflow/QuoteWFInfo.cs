@@ -10,6 +10,9 @@ namespace TormeVex
     /// </summary>
     public partial class QuoteWFInfo
     {
+        public QuoteTaskList TasksToDelete { get; set; } = new QuoteTaskList();
+        public List<int> GroupIDs { get; set; } = new List<int>();
+
         /// <summary>Points each link's tasks at the quote's task objects with the same IDs.</summary>
         public void UpdateLinks()
         {

@@ -1,8 +1,21 @@
+using System.Collections.Generic;
+using System;
 namespace TormeVex
 {
     /// <summary>A task as a workflow template places it: group, step, start day, length and buffer.</summary>
     public class WorkflowTask : Task
     {
+        /// <summary>A quote task's status as the server stores it (the values of QuoteTaskStatuses).</summary>
+        public enum TaskStatus
+        {
+            Pending = QuoteTaskStatuses.Active,
+            Overdue = QuoteTaskStatuses.Overdue
+        }
+
+        /// <summary>The IDs of the tasks that follow this one, and of those it follows.</summary>
+        public List<int> ChildTasks { get; } = new List<int>();
+        public List<int> ParentTasks { get; } = new List<int>();
+
         public WorkflowTask()
         {
         }

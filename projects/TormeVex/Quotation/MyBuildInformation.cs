@@ -1,0 +1,10 @@
+using System.Collections.Generic;
+using System;
+namespace TormeVex.Quotation
+{
+    public partial class MyBuildInformation
+    {
+
+
+    }
+}

@@ -1,0 +1,10 @@
+using System.Collections.Generic;
+using System;
+namespace ZALDETIA.ApplicationConfiguration
+{
+    public partial class DataSyncConfiguration
+    {
+
+
+    }
+}
