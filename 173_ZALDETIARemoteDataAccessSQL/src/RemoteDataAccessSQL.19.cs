@@ -548,7 +548,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             UpdateUsersLastServerUpdate(pplusConn, false, null);
         }
 
-        private void UpdateUsersLastServerUpdate(SqlConnection conn, bool externalOnly, SqlTransaction trans)
+        private void UpdateUsersLastServerUpdate(SqlConnection conn, bool externalOnly, SqlTransaction trans = null)
         {
             DiscountCodeDataAccess.UpdateUsersLastServerUpdate(conn, externalOnly, trans);
         }

@@ -1,10 +1,12 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
-    public enum ClientNoteType
+    public class ClientNoteType
     {
-        ID,
-        Name,
-        NoteType,
+        public int ID { get; set; }
+        public string Name { get; set; }
+        public ClientNoteTypes NoteType { get; set; }
 
     }
 }

@@ -1,9 +1,11 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
-    public enum CreditMemoType
+    public class CreditMemoType
     {
-        ID,
-        Name,
+        public Guid ID { get; set; }
+        public string Name { get; set; }
 
     }
 }

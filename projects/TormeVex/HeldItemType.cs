@@ -1,10 +1,12 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
-    public enum HeldItemType
+    public class HeldItemType
     {
-        HeldItemTypeID,
-        Name,
-        Active,
+        public int HeldItemTypeID { get; set; }
+        public string Name { get; set; }
+        public bool Active { get; set; }
 
     }
 }

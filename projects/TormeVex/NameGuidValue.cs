@@ -6,7 +6,7 @@ namespace TormeVex
     {
         public Guid ID { get; set; }
         public string Name { get; set; }
-        public double Value { get; set; }
+        public string Value { get; set; }
 
     }
 }

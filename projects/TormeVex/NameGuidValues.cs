@@ -4,6 +4,12 @@ namespace TormeVex
 {
     public class NameGuidValues : List<NameGuidValue>
     {
+        /// <summary>The item with that ID and value; null when none has both.</summary>
+        public NameGuidValue this[Guid id, string value]
+        {
+            get { return Find(item => item.ID == id && item.Value == value); }
+        }
+
 
 
         public int Count { get; set; }

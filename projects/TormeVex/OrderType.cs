@@ -1,12 +1,14 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
-    public enum OrderType
+    public class OrderType
     {
-        ID,
-        DisplayName,
-        IsDefault,
-        HardcodedType,
-        SecuritySetting,
+        public int ID { get; set; }
+        public string DisplayName { get; set; }
+        public bool IsDefault { get; set; }
+        public OrderTypeHardcodedType HardcodedType { get; set; }
+        public string SecuritySetting { get; set; }
 
     }
 }

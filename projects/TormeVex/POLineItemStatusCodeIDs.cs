@@ -1,10 +1,12 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
-    public enum POLineItemStatusCodeIDs
+    public class POLineItemStatusCodeIDs
     {
-        POLineItemID,
-        StatusCode1ID,
-        StatusCode2ID,
+        public Guid POLineItemID { get; set; }
+        public int StatusCode1ID { get; set; }
+        public int StatusCode2ID { get; set; }
 
     }
 }

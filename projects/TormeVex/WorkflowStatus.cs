@@ -1,11 +1,13 @@
+using System;
+using System.Collections.Generic;
 namespace TormeVex
 {
-    public enum WorkflowStatus
+    public class WorkflowStatus
     {
-        StatusOrder,
-        StatusType,
-        StatusID,
-        StatusName,
+        public int StatusOrder { get; set; }
+        public int StatusType { get; set; }
+        public int StatusID { get; set; }
+        public string StatusName { get; set; }
 
     }
 }

@@ -4,6 +4,11 @@ namespace ZALDETIA.ApplicationConfiguration
 {
     public partial class DataSyncConfiguration
     {
+        public bool SyncClientDataToERP { get; set; }
+        public bool SyncDiscountsAndChargesDataToERP { get; set; }
+        public bool SyncQuoteHeaderFieldDataToERP { get; set; }
+        public bool SyncUserMasterDataToERP { get; set; }
+
 
 
     }

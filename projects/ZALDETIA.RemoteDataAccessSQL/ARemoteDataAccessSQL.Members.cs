@@ -102,26 +102,6 @@ namespace ZALDETIA.IDataAccess
     }
 }
 
-// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.13.cs
-namespace ZALDETIA.IDataAccess
-{
-    using System;
-    using System.Data.SqlClient;
-    using System.Data;
-    using System.Web.Security;
-    using TormeVex.Security;
-    using TormeVex.Preferences;
-    using ZALDETIA.IDataAccess;
-    using WeltaRia.WebCommon;
-    using System.Collections.Concurrent;
-    using ZALDETIA.RemoteDataAccessSQL;
-
-    public abstract partial class ARemoteDataAccessSQL
-    {
-        public abstract void SaveClient(ClientData updateClients);
-    }
-}
-
 // 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.14.cs
 namespace ZALDETIA.IDataAccess
 {
@@ -2287,6 +2267,7 @@ namespace ZALDETIA.IDataAccess
     using System.Data;
     using System.Data.SqlClient;
     using TormeVex;
+    using TormeVex.Quotation;
     using ZALDETIA.RemoteDataAccessSQL;
 
     public abstract partial class ARemoteDataAccessSQL
@@ -3015,5 +2996,25 @@ namespace ZALDETIA.IDataAccess
         public abstract bool SendNonQuoteReportEmail(string messageTo, string messageFrom, string subject, string message, EmailPriority priority, string reportName, string reportOptionsXML, EmailQueueNonQuoteReportTypes reportType, String dataSourceXML);
         public abstract List<int> GetUsersToBrands(Guid UserID);
         public abstract List<int> GetClientsToBrands(Guid clientID);
+    }
+}
+
+// 173_ZALDETIARemoteDataAccessSQL RemoteDataAccessSQL.13.cs
+namespace ZALDETIA.IDataAccess
+{
+    using System;
+    using System.Data.SqlClient;
+    using System.Data;
+    using System.Web.Security;
+    using TormeVex.Security;
+    using TormeVex.Preferences;
+    using ZALDETIA.IDataAccess;
+    using WeltaRia.WebCommon;
+    using System.Collections.Concurrent;
+    using ZALDETIA.RemoteDataAccessSQL;
+
+    public abstract partial class ARemoteDataAccessSQL
+    {
+        public abstract void SaveClient(ClientData updateClients);
     }
 }

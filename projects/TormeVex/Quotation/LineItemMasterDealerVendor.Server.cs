@@ -6,6 +6,8 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class LineItemMasterDealerVendor
     {
+        public QuoteStatus VendorQuoteStatus { get; set; }
+
         public Guid QuoteID { get; set; }
     }
 }

@@ -4,6 +4,9 @@ namespace TormeVex.Quotation
 {
     public partial class MyBuildInformation
     {
+        public Guid MyBuildLineID { get; set; }
+        public byte[] MyBuildDataNative { get; set; }
+
 
 
     }

@@ -4,6 +4,8 @@ namespace TormeVex.Quotation
 {
     public partial class QuoteDiscountTotal
     {
+        public bool CalculatedValues { get; set; }
+
 
 
     }

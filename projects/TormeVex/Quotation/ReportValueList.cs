@@ -4,6 +4,8 @@ namespace TormeVex.Quotation
 {
     public partial class ReportValueList
     {
+        public int Count { get; set; }
+
 
 
     }

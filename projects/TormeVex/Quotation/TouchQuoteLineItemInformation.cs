@@ -4,6 +4,8 @@ namespace TormeVex.Quotation
 {
     public partial class TouchQuoteLineItemInformation
     {
+        public string CustomLineName { get; set; }
+
 
 
     }

@@ -6,6 +6,8 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class clsLineItem
     {
+        public StopTypeEnum StopType { get; set; }
+
         public LineItemDrawingList AdditionalDrawings { get; set; } = new LineItemDrawingList();
         public CustomColor CustomColor { get; set; } = new CustomColor();
         public List<string> LineColors { get; set; } = new List<string>();

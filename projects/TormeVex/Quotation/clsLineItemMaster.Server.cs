@@ -51,12 +51,14 @@ namespace TormeVex.Quotation
                 line.StopType = stopType;
         }
 
-        /// <summary>Whether any line stops ordering outright.</summary>
+        /// <summary>Whether the master or any of its lines stops ordering outright.</summary>
         public bool HasHardStopLimitations()
         {
+            if (StopType == StopTypeEnum.e_HardStop)
+                return true;
             foreach (clsLineItem line in LineItems)
             {
-                if (line.StopType == StopTypeEnum.HardStop)
+                if (line.StopType == StopTypeEnum.e_HardStop)
                     return true;
             }
             return false;

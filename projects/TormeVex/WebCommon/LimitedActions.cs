@@ -1,12 +1,14 @@
+using System;
+using System.Collections.Generic;
 namespace WeltaRia.WebCommon
 {
-    public enum LimitedActions
+    public class LimitedActions
     {
-        GroupName,
-        AssociatedSecurity,
-        StatusName,
-        StatusLevel,
-        AcceptedActions,
+        public string GroupName { get; set; }
+        public string AssociatedSecurity { get; set; }
+        public string StatusName { get; set; }
+        public int StatusLevel { get; set; }
+        public LimitedActionsAcceptedActions AcceptedActions { get; set; }
 
     }
 }
