@@ -551,11 +551,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     }
                     // New settings are saved before the link rows are inserted, so that their
                     // SecuritySettingID values exist when the inserts below refer to them.
-                    foreach (SecuritySettings settings in (ArrayList)newSettings)
+                    foreach (SecuritySettings settings in newSettings)
                     {
                         UpdateSecuritySettings(conn, settings, false);
                     }
-                    foreach (SecuritySettings settings in (ArrayList)checkedSettings)
+                    foreach (SecuritySettings settings in checkedSettings)
                     {
                         Int16 groupValue;
                         // A value that won't parse as Int16 is stored as 0, because TryParse

@@ -446,7 +446,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                // LinePKAttributes must hold an ArrayList of clsNameValue; any other type makes the
                // cast or the loop throw before anything is written.
-               foreach (clsNameValue nv in (ArrayList)quote.LinePKAttributes)
+               foreach (clsNameValue nv in quote.LinePKAttributes)
                {
                     // Pairs with an empty or null name or value are skipped, so they are never
                     // stored; if every pair is skipped, no database write happens at all.
@@ -502,7 +502,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     IsTableStructureExist = true;
                }
 
-               foreach (clsNameValue nv in (ArrayList)pkTest.LinePKAttributes)
+               foreach (clsNameValue nv in pkTest.LinePKAttributes)
                {
                     if (!string.IsNullOrEmpty(nv.Name) && !string.IsNullOrEmpty(nv.Value))
                     {

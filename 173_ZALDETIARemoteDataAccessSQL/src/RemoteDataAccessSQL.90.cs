@@ -471,7 +471,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 using (SqlCommand cmd = new SqlCommand(query, connection))
                 {
                     cmd.CommandType = CommandType.Text;
-                    foreach (clsLineItemMaster lim in (ArrayList)quote.LineItemMasters)
+                    foreach (clsLineItemMaster lim in quote.LineItemMasters)
                     {
                         if (!lim.HasHardStopLimitations())
                         {

@@ -1,6 +1,6 @@
 namespace TormeVex
 {
-    public class ABTestGroup
+    public enum ABTestGroup
     {
     }
 }

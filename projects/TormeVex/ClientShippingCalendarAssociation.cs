@@ -1,6 +1,21 @@
+using System.Collections.Generic;
+using System;
 namespace TormeVex
 {
     public class ClientShippingCalendarAssociation
     {
+        public Guid ClientID { get; set; }
+        public string ShippingCalendarAssociationKey { get; set; }
+        public Guid ShipBranchID { get; set; }
+        public Guid ClientShipAddressID { get; set; }
+
+        public ClientShippingCalendarAssociation(Guid clientID, string shippingCalendarAssociationKey, Guid shipBranchID, Guid clientShipAddressID)
+        {
+            ClientID = clientID;
+            ShippingCalendarAssociationKey = shippingCalendarAssociationKey;
+            ShipBranchID = shipBranchID;
+            ClientShipAddressID = clientShipAddressID;
+        }
+
     }
 }

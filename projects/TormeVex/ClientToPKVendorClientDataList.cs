@@ -5,6 +5,15 @@ namespace TormeVex
 {
     public class ClientToPKVendorClientDataList : List<ClientToPKVendorClientData>
     {
+        public ClientToPKVendorClientDataList()
+        {
+        }
+
+        public ClientToPKVendorClientDataList(Guid clientID)
+        {
+            ClientID = clientID;
+        }
+
         public Guid ClientID { get; set; }
 
     }

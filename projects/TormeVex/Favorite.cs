@@ -4,7 +4,7 @@ namespace TormeVex
 {
     public class Favorite
     {
-        public bool UserAction { get; set; }
+        public TormeVex.FavoriteActions UserAction { get; set; }
 
         public int FavoriteID { get; set; }
         public Guid UserID { get; set; }

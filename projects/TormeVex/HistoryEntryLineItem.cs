@@ -2,9 +2,15 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex
 {
-    public class HistoryEntryLineItem
+    public class HistoryEntryLineItem : Quotation.HistoryEntry
     {
-        public string LineItemHistoryType { get; set; }
+        public HistoryEntryLineItem(LineItemHistoryTypes lineItemHistoryType)
+        {
+            ID = Guid.NewGuid();
+            LineItemHistoryType = lineItemHistoryType;
+        }
+
+        public LineItemHistoryTypes LineItemHistoryType { get; set; }
 
         public Quotation.HistoryAction HistoryAction { get; set; }
         public string Note { get; set; }

@@ -11,28 +11,28 @@ namespace TormeVex
         public string ChargeName { get; set; }
         public int CategoryID { get; set; }
         public InstallationChargeTypes DealerChargeType { get; set; }
-        public byte DealerMaterialType { get; set; }
+        public TormeVex.InstallationMaterialTypes DealerMaterialType { get; set; }
         public decimal DealerMaterialPrice { get; set; }
         public decimal DealerMaterialPercent { get; set; }
         public bool DealerMaterialUsesChargeQty { get; set; }
-        public byte DealerLaborType { get; set; }
+        public TormeVex.InstallationLaborTypes DealerLaborType { get; set; }
         public decimal DealerLaborPrice { get; set; }
         public decimal DealerLaborPercent { get; set; }
         public bool DealerLaborUsesChargeQty { get; set; }
-        public byte DealerQuantityType { get; set; }
+        public TormeVex.InstallationQuantityTypes DealerQuantityType { get; set; }
         public decimal DealerChargeQuantity { get; set; }
         public bool DealerApplyMarkupsDiscounts { get; set; }
         public byte DealerTaxSelection { get; set; }
         public InstallationChargeTypes CustomerChargeType { get; set; }
-        public byte CustomerMaterialType { get; set; }
+        public TormeVex.InstallationMaterialTypes CustomerMaterialType { get; set; }
         public decimal CustomerMaterialPrice { get; set; }
         public decimal CustomerMaterialPercent { get; set; }
         public bool CustomerMaterialUsesChargeQty { get; set; }
-        public byte CustomerLaborType { get; set; }
+        public TormeVex.InstallationLaborTypes CustomerLaborType { get; set; }
         public decimal CustomerLaborPrice { get; set; }
         public decimal CustomerLaborPercent { get; set; }
         public bool CustomerLaborUsesChargeQty { get; set; }
-        public byte CustomerQuantityType { get; set; }
+        public TormeVex.InstallationQuantityTypes CustomerQuantityType { get; set; }
         public decimal CustomerChargeQuantity { get; set; }
         public bool CustomerApplyMarkupsDiscounts { get; set; }
         public int CustomerTaxSelection { get; set; }

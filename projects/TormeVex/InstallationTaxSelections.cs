@@ -1,6 +1,6 @@
 namespace TormeVex
 {
-    public class InstallationTaxSelections
+    public enum InstallationTaxSelections
     {
     }
 }

@@ -4,6 +4,11 @@ namespace TormeVex
 {
     public class LineItemExistingData
     {
+        public LineItemExistingData(Guid lineItemID)
+        {
+            LineItemID = lineItemID;
+        }
+
         public Guid LineItemID { get; set; }
         public bool LineExists { get; set; }
         public Quotation.CanceledStatus Canceled { get; set; }

@@ -8,7 +8,7 @@ namespace TormeVex
         public int LineItemRetentionID { get; set; }
         public float Percentage { get; set; }
         public Guid OptionQuoteID { get; set; }
-        public float Quantity { get; set; }
+        public double Quantity { get; set; }
         public Guid InvoiceID { get; set; }
         public double RetentionValue { get; set; }
 

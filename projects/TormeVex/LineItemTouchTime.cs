@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex
 {
-    public class LineItemTouchTime
+    public class LineItemTouchTime : TouchTime
     {
         public Guid LineItemID { get; set; }
         public int ComponentID { get; set; }

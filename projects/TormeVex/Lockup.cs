@@ -1,6 +1,6 @@
 namespace TormeVex
 {
-    public class Lockup
+    public enum Lockup
     {
     }
 }

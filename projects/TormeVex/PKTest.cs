@@ -29,7 +29,7 @@ namespace TormeVex
         public int PartNumber { get; set; }
         public bool BOMOverRide { get; set; }
         public int BaselineSessionID { get; set; }
-        public int ConfiguratorContext { get; set; }
+        public TormeVex.WebConfiguratorContext ConfiguratorContext { get; set; }
         public Guid ClientID { get; set; }
         public string QASnapshot { get; set; }
         public PKTestPriceModList PriceModsCustomer { get; set; }

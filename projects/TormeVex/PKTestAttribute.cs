@@ -5,7 +5,7 @@ namespace TormeVex
     public class PKTestAttribute
     {
         public string Name { get; set; }
-        public double Value { get; set; }
+        public string Value { get; set; }
         public int LineItemNumber { get; set; }
 
     }

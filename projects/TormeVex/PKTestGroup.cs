@@ -12,7 +12,7 @@ namespace TormeVex
         public int BusinessSegmentID { get; set; }
         public string MarketSegmentID { get; set; }
         public ConfiguratorClasses ConfiguratorClass { get; set; }
-        public byte PKTestGroupType { get; set; }
+        public TormeVex.PKTestGroupTypes PKTestGroupType { get; set; }
 
     }
 }

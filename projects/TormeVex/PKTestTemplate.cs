@@ -4,6 +4,15 @@ namespace TormeVex
 {
     public class PKTestTemplate
     {
+        public PKTestTemplate()
+        {
+        }
+
+        public PKTestTemplate(PKAutomationTemplateTypeEnum type)
+        {
+            Type = type;
+        }
+
         public List<TormeVex.PKConformanceRules.PKConformanceRule> DatabaseConformanceRules { get; set; }
 
         public int ID { get; set; }

@@ -4,6 +4,19 @@ namespace TormeVex
 {
     public class PaymentInformation
     {
+        public bool IsDeposit { get; set; }
+        public int PaymentID { get; set; }
+
+        public PaymentInformation()
+        {
+        }
+
+        public PaymentInformation(bool isDeposit, int paymentID)
+        {
+            IsDeposit = isDeposit;
+            PaymentID = paymentID;
+        }
+
         public bool HaveData()
         {
             return ModelData.HasData(this);
@@ -19,7 +32,7 @@ namespace TormeVex
         public string PaymentNotes { get; set; }
         public string AuthorizationNumber { get; set; }
         public string AccountNumber { get; set; }
-        public int PaymentMethod { get; set; }
+        public TormeVex.PaymentMethodEnum PaymentMethod { get; set; }
         public CreditCardTypes CreditCardType { get; set; }
         public string SubscriptionId { get; set; }
 

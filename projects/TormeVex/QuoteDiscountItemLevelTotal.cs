@@ -10,7 +10,7 @@ namespace TormeVex
         }
 
         public Guid ItemID { get; set; }
-        public string QuoteDiscountItemLevelTotalType { get; set; }
+        public QuoteDiscountItemLevelTotalTypes QuoteDiscountItemLevelTotalType { get; set; }
         public string CustomerPriceDiscount { get; set; }
         public string CustomerPriceDiscountForChargeCalculation { get; set; }
         public string CustomerFreightAmountDiscount { get; set; }

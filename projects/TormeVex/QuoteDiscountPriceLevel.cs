@@ -1,6 +1,6 @@
 namespace TormeVex
 {
-    public class QuoteDiscountPriceLevel
+    public enum QuoteDiscountPriceLevel
     {
     }
 }

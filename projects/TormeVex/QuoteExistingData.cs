@@ -4,6 +4,13 @@ namespace TormeVex
 {
     public class QuoteExistingData
     {
+        public Guid QuoteID { get; }
+
+        public QuoteExistingData(Guid quoteID)
+        {
+            QuoteID = quoteID;
+        }
+
         public DateTime NewQuoteLastModified { get; set; }
         public bool QuoteExists { get; set; }
         public bool QuoteSeemsLikeStub { get; set; }

@@ -5,7 +5,7 @@ namespace TormeVex
     public class QuotePrintHeader
     {
         public List<System.Guid> RelatedUsers { get; set; }
-        public string Action { get; set; }
+        public QuotePrintHeaderAction Action { get; set; }
 
         public Guid QuotePrintHeaderID { get; set; }
         public string RealName { get; set; }

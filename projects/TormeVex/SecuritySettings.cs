@@ -4,7 +4,7 @@ namespace TormeVex
 {
     public class SecuritySettings
     {
-        public double Value { get; set; }
+        public string Value { get; set; }
 
         public Guid SecuritySettingID { get; set; }
         public Guid ApplicationID { get; set; }

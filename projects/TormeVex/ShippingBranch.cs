@@ -4,6 +4,16 @@ namespace TormeVex
 {
     public class ShippingBranch
     {
+        public ShippingBranch()
+        {
+        }
+
+        /// <summary>A branch from its row of the ShippingBranches table (columns named as the properties).</summary>
+        public ShippingBranch(System.Data.DataRow row)
+        {
+            ModelData.Fill(this, row);
+        }
+
         public Guid ShippingBranchID { get; set; }
         public string Name { get; set; }
         public int CountryID { get; set; }

@@ -4,7 +4,7 @@ namespace TormeVex
 {
     public class SqlParameterInfo
     {
-        public double Value { get; set; }
+        public bool Value { get; set; }
 
         public System.Data.SqlDbType Type { get; set; }
         public string Name { get; set; }

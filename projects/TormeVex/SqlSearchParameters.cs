@@ -7,7 +7,7 @@ namespace TormeVex
         public List<string> WhereClauses { get; set; } = new List<string>();
         public SqlJoins RequiredJoins { get; set; }
 
-        public bool UserID { get; set; }
+        public Guid UserID { get; set; }
         public List<TormeVex.SqlParameterInfo> SqlParameters { get; set; }
         public string OrderByClause { get; set; }
 

@@ -7,7 +7,7 @@ namespace TormeVex
         public Guid TemplateLineItemMasterID { get; set; }
         public Guid TemplateLineItemID { get; set; }
         public string LineNumber { get; set; }
-        public float Quantity { get; set; }
+        public double Quantity { get; set; }
         public string Description { get; set; }
         public bool ContractAdjustment { get; set; }
         public float RetentionPct { get; set; }

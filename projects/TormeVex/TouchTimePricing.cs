@@ -5,7 +5,7 @@ namespace TormeVex
     public class TouchTimePricing
     {
         public int CrewSize { get; set; }
-        public int RateType { get; set; }
+        public TormeVex.TouchTimeRateType RateType { get; set; }
         public float Rate { get; set; }
         public int Interval { get; set; }
         public int MinChargeFactor { get; set; }

@@ -1,8 +1,17 @@
+using System;
 using System.Collections.Generic;
 
 namespace TormeVex
 {
     public class VersionFilterRuleList : List<VersionFilterRule>
     {
+        public VersionFilterRuleList()
+        {
+        }
+
+        public VersionFilterRuleList(int capacity) : base(capacity)
+        {
+        }
+
     }
 }

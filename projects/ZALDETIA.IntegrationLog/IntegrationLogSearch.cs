@@ -4,7 +4,7 @@ namespace ZALDETIA.IntegrationLog
 {
     public class IntegrationLogSearch
     {
-        public string IntegrationLogType { get; set; }
+        public IntegrationLogTypeSearch IntegrationLogType { get; set; }
         public string Message { get; set; }
         public int QuoteNumber { get; set; }
 

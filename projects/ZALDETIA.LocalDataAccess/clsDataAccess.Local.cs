@@ -296,7 +296,7 @@ namespace ZALDETIA.LocalDataAccess
         }
 
         /// <summary>The ID of the named project of the opportunity, or -1.</summary>
-        private int GetProjectID(string projectName, int opportunityID)
+        private int GetProjectID(string projectName, string opportunityID)
         {
             using (DbConnection connection = GetDBConnection())
             using (DbCommand command = DBFactory.GetCommand(m_eBraberenDBType, "SELECT ProjectID FROM Projects WHERE ProjectName = @ProjectName AND OpportunityID = @OpportunityID", connection))

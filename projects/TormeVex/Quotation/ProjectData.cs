@@ -7,7 +7,7 @@ namespace TormeVex.Quotation
     {
         public int ProjectID { get; set; } = -1;
         public string ProjectName { get; set; } = string.Empty;
-        public int OpportunityID { get; set; } = -1;
+        public string OpportunityID { get; set; } = "-1";
 
         /// <summary>Reads &lt;Project ProjectID=".." ProjectName=".." OpportunityID=".."/&gt;.</summary>
         public void LoadSerialization(string serialization)
@@ -17,7 +17,7 @@ namespace TormeVex.Quotation
             XmlElement project = doc.DocumentElement;
             ProjectID = int.Parse(project.GetAttribute("ProjectID"));
             ProjectName = project.GetAttribute("ProjectName");
-            OpportunityID = int.Parse(project.GetAttribute("OpportunityID"));
+            OpportunityID = project.GetAttribute("OpportunityID");
         }
     }
 }

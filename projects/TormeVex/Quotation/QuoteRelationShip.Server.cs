@@ -8,9 +8,9 @@ namespace TormeVex.Quotation
     {
         public string ChildQuoteName { get; set; }
         public int SortOrderPosition { get; set; }
-        public int TotalCustomerPrice { get; set; }
+        public double TotalCustomerPrice { get; set; }
         public QuoteStatus Status { get; set; }
-        public int TotalCustomerDiscountAmount { get; set; }
+        public decimal TotalCustomerDiscountAmount { get; set; }
         public string IntegrationStatus { get; set; }
         public decimal TotalCustomerListPrice { get; set; }
         public decimal TotalCustomerSubTotal { get; set; }

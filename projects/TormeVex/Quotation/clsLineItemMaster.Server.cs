@@ -83,7 +83,7 @@ namespace TormeVex.Quotation
         public string i360ConfigurationVersion { get; set; }
         public string i360ConfigurationName { get; set; }
         public Guid SourceLineItemMaster { get; set; }
-        public int ReturnLIM { get; set; }
+        public TormeVex.ReturnLIMTypes ReturnLIM { get; set; }
         public int ClientSKUID { get; set; }
         public StockUnits.StockUnitDescription ClientSKU { get; set; }
         public LineItemMasterReorderDetails ReorderDetails { get; set; }
@@ -106,7 +106,7 @@ namespace TormeVex.Quotation
         public string DescriptionXML { get; set; }
         public bool isFromQuoteTemplate { get; set; }
         public bool ContractAdjustment { get; set; }
-        public int LineItemOptionsExtracted { get; set; }
+        public TormeVex.LineItemOptionsExtractedStatus LineItemOptionsExtracted { get; set; }
         public bool ExcludeFromPostOrderIntegrations { get; set; }
         public ConfiguratorClasses ConfiguratorClass { get; set; }
         public DateTime UnitConfigLastModified { get; set; }
@@ -116,7 +116,7 @@ namespace TormeVex.Quotation
         public DateTime LastEngineeringTime { get; set; }
         public bool DMSServicePlaceholder { get; set; }
         public PartUnitOfMeasureSource PartUnitOfMeasureSource { get; set; }
-        public byte InitialConfigurationMethod { get; set; }
+        public InitialConfigurationMethods InitialConfigurationMethod { get; set; }
         public Guid ImageFileID { get; set; }
         public int ClientSKUVersion { get; set; }
         public int PKCultureID { get; set; }

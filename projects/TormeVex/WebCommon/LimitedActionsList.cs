@@ -1,8 +1,17 @@
+using System;
 using System.Collections.Generic;
 
 namespace WeltaRia.WebCommon
 {
     public class LimitedActionsList : List<LimitedActions>
     {
+        public LimitedActionsList()
+        {
+        }
+
+        public LimitedActionsList(int capacity) : base(capacity)
+        {
+        }
+
     }
 }

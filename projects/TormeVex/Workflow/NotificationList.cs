@@ -6,6 +6,18 @@ namespace TormeVex
     /// <summary>Notifications, each with the notifications it triggers.</summary>
     public partial class NotificationList : List<Notification>
     {
+        /// <summary>The notification the list's notifications belong to; empty for the top of a tree.</summary>
+        public Guid ParentID { get; }
+
+        public NotificationList()
+        {
+        }
+
+        public NotificationList(Guid parentID)
+        {
+            ParentID = parentID;
+        }
+
         /// <summary>Moves each notification whose ParentID is another's NotificationID under that one.</summary>
         public void BuildTree()
         {
