@@ -4,7 +4,7 @@ namespace TormeVex
 {
     public class AttributeDisplayRow
     {
-        public int UnitNumber { get; set; }
+        public string UnitNumber { get; set; }
         public List<TormeVex.AttributeDisplayRecord> AttributeDisplay { get; set; }
 
     }

@@ -5,11 +5,11 @@ namespace TormeVex
     public class ClientShippingCalendarAssociation
     {
         public Guid ClientID { get; set; }
-        public string ShippingCalendarAssociationKey { get; set; }
+        public Guid ShippingCalendarAssociationKey { get; set; }
         public Guid ShipBranchID { get; set; }
         public Guid ClientShipAddressID { get; set; }
 
-        public ClientShippingCalendarAssociation(Guid clientID, string shippingCalendarAssociationKey, Guid shipBranchID, Guid clientShipAddressID)
+        public ClientShippingCalendarAssociation(Guid clientID, Guid shippingCalendarAssociationKey, Guid shipBranchID, Guid clientShipAddressID)
         {
             ClientID = clientID;
             ShippingCalendarAssociationKey = shippingCalendarAssociationKey;

@@ -5,7 +5,7 @@ namespace TormeVex
     public class ClientsLockup
     {
         public Guid ClientID { get; set; }
-        public int Lockup { get; set; }
+        public TormeVex.Lockup Lockup { get; set; }
         public double Cost { get; set; }
         public DateTime ExpirationDate { get; set; }
 

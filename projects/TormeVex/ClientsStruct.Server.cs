@@ -11,8 +11,8 @@ namespace TormeVex
             ModelData.FromXml(this, xml);
         }
 
-        public string DiscountCodes { get; set; }
-        public string CustomerListPriceCodes { get; set; }
+        public NameValue.DiscountCodeList DiscountCodes { get; set; }
+        public NameValue.DiscountCodeList CustomerListPriceCodes { get; set; }
         public List<TormeVex.Preferences.clsPreferences> ConfiguratorPreferences { get; set; }
         public string ShipMobilePhone { get; set; }
         public string BillMobilePhone { get; set; }

@@ -14,8 +14,8 @@ namespace TormeVex
             ModelData.Fill(this, row);
         }
 
-        public Dictionary<string, string> TranslatedNames { get; set; } = new Dictionary<string, string>();
-        public Dictionary<string, string> TranslatedDescriptions { get; set; } = new Dictionary<string, string>();
+        public Dictionary<int, string> TranslatedNames { get; set; } = new Dictionary<int, string>();
+        public Dictionary<int, string> TranslatedDescriptions { get; set; } = new Dictionary<int, string>();
 
         public Guid DiscountID { get; set; }
 

@@ -1,6 +1,6 @@
 namespace TormeVex
 {
-    public class FastSerializableDataSet
+    public class FastSerializableDataSet : System.Data.DataSet
     {
     }
 }

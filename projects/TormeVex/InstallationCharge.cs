@@ -22,7 +22,7 @@ namespace TormeVex
         public TormeVex.InstallationQuantityTypes DealerQuantityType { get; set; }
         public decimal DealerChargeQuantity { get; set; }
         public bool DealerApplyMarkupsDiscounts { get; set; }
-        public byte DealerTaxSelection { get; set; }
+        public TormeVex.InstallationTaxSelections DealerTaxSelection { get; set; }
         public InstallationChargeTypes CustomerChargeType { get; set; }
         public TormeVex.InstallationMaterialTypes CustomerMaterialType { get; set; }
         public decimal CustomerMaterialPrice { get; set; }
@@ -35,7 +35,7 @@ namespace TormeVex
         public TormeVex.InstallationQuantityTypes CustomerQuantityType { get; set; }
         public decimal CustomerChargeQuantity { get; set; }
         public bool CustomerApplyMarkupsDiscounts { get; set; }
-        public int CustomerTaxSelection { get; set; }
+        public TormeVex.InstallationTaxSelections CustomerTaxSelection { get; set; }
 
     }
 }

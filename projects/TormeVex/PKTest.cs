@@ -5,7 +5,7 @@ namespace TormeVex
     public class PKTest
     {
         public double DealerPrice { get; set; }
-        public string DealerDiscounts { get; set; }
+        public PKTestPriceModList DealerDiscounts { get; set; }
 
         public int PKTestID { get; set; }
         public string Name { get; set; }

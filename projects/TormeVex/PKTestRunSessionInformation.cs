@@ -12,7 +12,7 @@ namespace TormeVex
         public int TestCaseCount { get; set; }
         public DateTime? FirstPriceDate { get; set; }
         public string SessionLabel { get; set; }
-        public string ConformanceRules { get; set; }
+        public PKConformanceRules.PKConformanceRuleList ConformanceRules { get; set; }
 
     }
 }

@@ -10,8 +10,8 @@ namespace TormeVex
         public decimal? Price { get; set; }
         public bool IsAvailable { get; set; }
         public string Message { get; set; }
-        public string PriceMods { get; set; }
-        public string Attributes { get; set; }
+        public PKTestPriceModList PriceMods { get; set; }
+        public PKTestAttributeList Attributes { get; set; }
 
     }
 }

@@ -7,10 +7,10 @@ namespace TormeVex
         public string SKU { get; set; }
         public string Description { get; set; }
         public Guid LineItemMasterID { get; set; }
-        public double CustomerPrice { get; set; }
+        public double? CustomerPrice { get; set; }
         public Guid QuoteID { get; set; }
 
-        public ProductBuilderRecord(string sku, string description, Guid lineItemMasterID, double customerPrice, Guid quoteID)
+        public ProductBuilderRecord(string sku, string description, Guid lineItemMasterID, double? customerPrice, Guid quoteID)
         {
             SKU = sku;
             Description = description;

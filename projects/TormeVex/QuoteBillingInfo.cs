@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex
 {
-    public class QuoteBillingInfo
+    public class QuoteBillingInfo : Quotation.AddressInfo
     {
         public string Name { get; set; }
         public string Address1 { get; set; }

@@ -4,7 +4,7 @@ namespace TormeVex
 {
     public class SqlParameterInfo
     {
-        public bool Value { get; set; }
+        public System.Guid Value { get; set; }
 
         public System.Data.SqlDbType Type { get; set; }
         public string Name { get; set; }

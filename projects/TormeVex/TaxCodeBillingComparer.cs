@@ -1,6 +1,13 @@
+using System.Collections.Generic;
+using System;
 namespace TormeVex
 {
-    public class TaxCodeBillingComparer
+    public class TaxCodeBillingComparer : IComparer<TaxCodeBilling>
     {
+        public int Compare(TaxCodeBilling x, TaxCodeBilling y)
+        {
+            return string.Compare(x.ToString(), y.ToString(), StringComparison.Ordinal);
+        }
+
     }
 }

@@ -4,7 +4,7 @@ namespace TormeVex
 {
     public class TemplateInfo
     {
-        public List<Quotation.clsLineItem> LineItems { get; set; } = new List<Quotation.clsLineItem>();
+        public List<TemplateLineItemInfo> LineItems { get; set; } = new List<TemplateLineItemInfo>();
 
         public void LoadSerialization(string xml)
         {
@@ -12,7 +12,11 @@ namespace TormeVex
         }
 
         public List<TormeVex.TemplateInfo> Options { get; set; }
-        public static string CompareTemplatesByQuoteName { get; set; }
+        /// <summary>Orders templates by the name of their quote.</summary>
+        public static int CompareTemplatesByQuoteName(TemplateInfo x, TemplateInfo y)
+        {
+            return string.Compare(x.QuoteName, y.QuoteName, StringComparison.CurrentCulture);
+        }
 
         public clsTemplate Template { get; set; }
         public string QuoteName { get; set; }

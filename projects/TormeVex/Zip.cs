@@ -9,6 +9,18 @@ namespace TormeVex
     /// <summary>Stored data compressed as a zip archive holding one entry.</summary>
     public static class Zip
     {
+        /// <summary>The bytes as a zip archive of one entry.</summary>
+        public static byte[] ZipData(byte[] data)
+        {
+            using (ZipFile zip = new ZipFile())
+            using (MemoryStream output = new MemoryStream())
+            {
+                zip.AddEntry(EntryName, data);
+                zip.Save(output);
+                return output.ToArray();
+            }
+        }
+
         /// <summary>
         /// The stream's data (from its start when startAtBeginning) GZip-compressed, in a new
         /// stream at position 0; closeInput closes the given stream once it is read.

@@ -19,13 +19,13 @@ namespace ZALDETIA.ApplicationConfiguration
         public string EnableSoldToSearch { get; set; } = string.Empty;
 
         public string CommentRoomFieldTitle { get; set; }
-        public string IncludeIncompletePaymentsInTotals { get; set; }
+        public bool IncludeIncompletePaymentsInTotals { get; set; }
         public List<string> DuplicateClientCheckFields { get; set; }
         public string AddressReplaceTextForBilling { get; set; }
         public string CustomStoredProcedureToExecuteOnProjectSQLSave { get; set; }
         public string QuoteArchiveSearchFields { get; set; }
         public string SeparationMode { get; set; }
-        public string BrandFilter { get; set; }
+        public TormeVex.BrandFilterType BrandFilter { get; set; }
         public string LineItemNotesFieldForReleaseScreensShippingInstructions { get; set; }
 
         public bool GenerateLineItemHistoryForChildLines { get; set; }

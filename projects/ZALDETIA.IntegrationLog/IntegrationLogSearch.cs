@@ -6,7 +6,7 @@ namespace ZALDETIA.IntegrationLog
     {
         public IntegrationLogTypeSearch IntegrationLogType { get; set; }
         public string Message { get; set; }
-        public int QuoteNumber { get; set; }
+        public string QuoteNumber { get; set; }
 
         public DateTime CreationDateEnd { get; set; }
         public DateTime CreationDateStart { get; set; }

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 namespace ZALDETIA.IntegrationLog
 {
-    public class IntegrationLogSearchResult
+    public class IntegrationLogSearchResult : IntegrationLog
     {
         public IntegrationLogType IntegrationLogType { get; set; }
 

@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 
 namespace TormeVex.NameValue
@@ -5,6 +6,12 @@ namespace TormeVex.NameValue
     /// <summary>A list of names with their GUIDs.</summary>
     public class NameGUIDList : List<NameGUID>
     {
+        /// <summary>Whether an item has the ID.</summary>
+        public bool Contains(Guid id)
+        {
+            return Exists(item => item.ID == id);
+        }
+
         public NameGUIDList()
         {
         }

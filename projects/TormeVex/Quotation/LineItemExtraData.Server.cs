@@ -11,12 +11,12 @@ namespace TormeVex.Quotation
         public string DPrating { get; set; }
         public string LongConfigDesc { get; set; }
         public string OverAllUnitSize { get; set; }
-        public double RoHeight { get; set; }
-        public double RoWidth { get; set; }
+        public string RoHeight { get; set; }
+        public string RoWidth { get; set; }
         public string ShortConfigDesc { get; set; }
         public string SolarHeatGain { get; set; }
         public string SolarHeatGain2 { get; set; }
-        public double UValue { get; set; }
+        public string UValue { get; set; }
         public string UValue2 { get; set; }
         public string VisibleLightTransmittance { get; set; }
         public string VisibleLightTransmittance2 { get; set; }

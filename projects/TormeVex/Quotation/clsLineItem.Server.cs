@@ -13,7 +13,7 @@ namespace TormeVex.Quotation
         public List<string> LineColors { get; set; } = new List<string>();
         public TouchQuoteLineItemInformation TouchQuote { get; set; } = new TouchQuoteLineItemInformation();
         public TouchTimeList TouchTimes { get; set; } = new TouchTimeList();
-        public List<WeltaRia.WebCommon.TwoStepCompanyDiscount> TwoStepCompanyDiscounts { get; set; } = new List<WeltaRia.WebCommon.TwoStepCompanyDiscount>();
+        public List<NameValue.clsNameValueVisible> TwoStepCompanyDiscounts { get; set; } = new List<NameValue.clsNameValueVisible>();
         private System.Drawing.Bitmap m_oImage;
 
         public void SetImage(System.Drawing.Bitmap image)

@@ -68,7 +68,7 @@ namespace TormeVex.Quotation
         public bool ReorderFlag { get; set; }
         public string Rejected { get; set; }
         public string VendorIndependentPricing { get; set; }
-        public Guid IntegrationID { get; set; }
+        public string IntegrationID { get; set; }
         public string SKUIdentifier { get; set; }
         public string OldSKUIdentifier { get; set; }
 
@@ -125,6 +125,6 @@ namespace TormeVex.Quotation
         public System.IO.MemoryStream SpecialUnitDrawing { get; set; }
         public bool SpecialUnitDrawingSet { get; set; }
         public string CustomIntegrationHashCode { get; set; }
-        public List<LineItemDrawing> AdditionalDrawings { get; set; }
+        public LineItemDrawingList AdditionalDrawings { get; set; }
     }
 }

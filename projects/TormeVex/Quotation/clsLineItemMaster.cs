@@ -28,7 +28,7 @@ namespace TormeVex.Quotation
 
         public List<clsLineItem> LineItems { get; } = new List<clsLineItem>();
 
-        public List<clsLineItemMaster> LineItemMasters { get; } = new List<clsLineItemMaster>();
+        public LineItemMasterList LineItemMasters { get; } = new LineItemMasterList();
 
         /// <summary>The names of the drawing files of this line.</summary>
         public List<string> DrawingFileNames { get; } = new List<string>();

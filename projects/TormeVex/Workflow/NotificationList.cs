@@ -6,6 +6,18 @@ namespace TormeVex
     /// <summary>Notifications, each with the notifications it triggers.</summary>
     public partial class NotificationList : List<Notification>
     {
+        /// <summary>The notification with that ID; null when none has it.</summary>
+        public Notification this[Guid notificationID]
+        {
+            get { return Find(n => n.NotificationID == notificationID); }
+        }
+
+        /// <summary>Orders notifications by target date, earliest first.</summary>
+        public static int CompareByNotificationsTargetDate(Notification x, Notification y)
+        {
+            return x.TargetDate.CompareTo(y.TargetDate);
+        }
+
         /// <summary>The notification the list's notifications belong to; empty for the top of a tree.</summary>
         public Guid ParentID { get; }
 
