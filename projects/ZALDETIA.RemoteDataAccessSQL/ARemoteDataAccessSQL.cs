@@ -28,6 +28,9 @@ namespace ZALDETIA.IDataAccess
         /// <summary>Whether quotes are saved in the latest database schema version.</summary>
         public bool SwitchToLatestDBSchemaVersion { get; set; }
 
+        /// <summary>Saves the master and those of its lines that changed (all when ForceSaveAllLines) into the quote.</summary>
+        public abstract bool AddSmartLineItemMaster(Guid QuoteID, clsLineItemMaster oIM, Guid quoteHistoryID, bool ForceSaveAllLines, DateTime? quoteLastModified, HistoryAction? overrideHistoryAction, QuoteHashCodeTypeVersion? quoteHashCodeTypeVersion);
+
         /// <summary>
         /// Connects to the database at overrideDataBaseLocation, or, when that is empty, to the
         /// configuration's SQLServerConnectionString.

@@ -4,7 +4,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
 {
     public partial class RemoteDataAccessSQL
     {
-        public bool UseUnitConfigHashing { get; set; }
 
         /// <summary>The helpers the remoting sinks share.</summary>
         public static class CommonFunctions

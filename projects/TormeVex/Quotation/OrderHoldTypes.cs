@@ -1,4 +1,4 @@
-namespace TormeVex
+namespace TormeVex.Quotation
 {
     public enum OrderHoldTypes
     {
