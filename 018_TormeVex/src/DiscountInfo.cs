@@ -19,7 +19,8 @@ namespace TormeVex
             Quote,
             Client,
             ClientShipAddress,
-            Promotion
+            Promotion,
+            ShippingAddress = ClientShipAddress
         }
 
         public DiscountSourceEnum Source;

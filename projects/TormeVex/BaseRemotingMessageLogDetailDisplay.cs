@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class BaseRemotingMessageLogDetailDisplay
     {
+        public RemotingMessageLogDetailData DetailData { get; } = new RemotingMessageLogDetailData();
+
         public RemotingMessageLogTypes RemotingMessageLogType { get; set; }
 
 

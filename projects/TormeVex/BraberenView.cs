@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class BraberenView
     {
+        public BraberenViewFields Fields { get; } = new BraberenViewFields();
+
         public BraberenViewTypes ViewType { get; set; }
 
         public static BraberenView CreateDefaultView(BraberenViewTypes viewType)

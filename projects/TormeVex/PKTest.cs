@@ -28,7 +28,7 @@ namespace TormeVex
         public string ProductCode { get; set; }
         public int PartNumber { get; set; }
         public bool BOMOverRide { get; set; }
-        public int BaselineSessionID { get; set; }
+        public int? BaselineSessionID { get; set; }
         public TormeVex.WebConfiguratorContext ConfiguratorContext { get; set; }
         public Guid ClientID { get; set; }
         public string QASnapshot { get; set; }

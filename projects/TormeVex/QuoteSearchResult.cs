@@ -4,6 +4,12 @@ namespace TormeVex
 {
     public class QuoteSearchResult
     {
+        public ClientsStruct clientinfo { get; set; } = new ClientsStruct();
+        public List<Quotation.LineItemMasterDealerVendor> DealerVendors { get; set; } = new List<Quotation.LineItemMasterDealerVendor>();
+        /// <summary>The names of the quote's vendors that are not on this server, comma separated.</summary>
+        public string NonFENMEROVendorNames { get; set; }
+
+
         public CustomQuoteStatus CustomQuoteStatusValue { get; set; }
 
 

@@ -7,6 +7,21 @@ namespace TormeVex
     /// <summary>SQL text and connection string helpers.</summary>
     public static class SQLHelper
     {
+        /// <summary>The text without single quotes, to stand inside a SQL string literal.</summary>
+        public static string MakeSQLStatementSafeNoQuotes(string Text)
+        {
+            return Text == null ? string.Empty : Text.Replace("'", string.Empty);
+        }
+
+        /// <summary>
+        /// The search text for a LIKE or = comparison: the user's * becomes SQL's %, SQL's own
+        /// wildcards (%, _) are kept, and single quotes are doubled.
+        /// </summary>
+        public static string MakeSQLStatementForWCSearchWithSQLWCSupport(string SearchText)
+        {
+            return MakeSQLStatementForWildCardSearch(MakeSQLStatementSafeQuotesAllowed(SearchText));
+        }
+
         /// <summary>
         /// The value of a field of a connection string ("database" in "Server=a;Database=b" gives
         /// "b"), matched without regard to case; an empty string when the field is absent.

@@ -28,7 +28,7 @@ namespace TormeVex
         public int CustomAreaID { get; set; }
         public string Name { get; set; }
         public string Code { get; set; }
-        public int SortOrder { get; set; }
+        public int? SortOrder { get; set; }
         public TrainingGroupList Groups { get; set; }
 
     }

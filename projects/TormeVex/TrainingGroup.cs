@@ -27,7 +27,7 @@ namespace TormeVex
         public int GroupID { get; set; }
         public int CustomGroupID { get; set; }
         public string Name { get; set; }
-        public int SortOrder { get; set; }
+        public int? SortOrder { get; set; }
         public TrainingLinkList Links { get; set; }
 
     }

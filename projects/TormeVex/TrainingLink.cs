@@ -28,7 +28,7 @@ namespace TormeVex
         public int CustomLinkID { get; set; }
         public string Name { get; set; }
         public string Link { get; set; }
-        public int SortOrder { get; set; }
+        public int? SortOrder { get; set; }
 
     }
 }

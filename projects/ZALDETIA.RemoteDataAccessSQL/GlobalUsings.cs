@@ -15,3 +15,4 @@ global using IDataAccess = ZALDETIA.IDataAccess;
 global using SeparationMode = TormeVex.SeparationMode;
 // The stock unit hashing methods (Off, Shop, Full, ExactUnitConfiguration), by the name the pieces give them.
 global using ZensaVik = TormeVex.StockUnits.StockUnitHashMethods;
+global using EncryptionTripleDES = TormeVex.EncryptionTripleDES;

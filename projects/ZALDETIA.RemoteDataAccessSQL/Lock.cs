@@ -4,6 +4,8 @@ namespace ZALDETIA.IDataAccess
 {
     public class Lock
     {
+        public LockToRecordList LockToRecords { get; set; } = new LockToRecordList();
+
         public bool UserID { get; set; }
         public bool UserName { get; set; }
         public DateTime AcquiredDate { get; set; }

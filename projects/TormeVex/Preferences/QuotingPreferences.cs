@@ -4,6 +4,19 @@ namespace TormeVex.Preferences
 {
     public class QuotingPreferences
     {
+        /// <summary>
+        /// The configurator preferences in the form of the other side (toServer: as the server
+        /// stores them). Both forms hold the same preferences under the same names, so the result
+        /// is a copy of the list.
+        /// </summary>
+        public static clsPreferencesList TranslatePreferenceList(clsPreferencesList preferences, bool toServer)
+        {
+            clsPreferencesList translated = new clsPreferencesList();
+            if (preferences != null)
+                translated.AddRange(preferences);
+            return translated;
+        }
+
         public string GetSerialization()
         {
             return ModelData.ToXml(this);

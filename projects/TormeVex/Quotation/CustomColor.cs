@@ -4,6 +4,16 @@ namespace TormeVex.Quotation
 {
     public partial class CustomColor
     {
+        public string GetSerialization()
+        {
+            return ModelData.ToXml(this);
+        }
+
+        public void LoadSerialization(string xml)
+        {
+            ModelData.FromXml(this, xml);
+        }
+
 
 
     }

@@ -4,6 +4,8 @@ namespace TormeVex.Quotation
 {
     public class ProjectConfigQuestion
     {
+        public List<ProjectConfigAnswer> AvailableAnswers { get; } = new List<ProjectConfigAnswer>();
+
         public ProjectQuestionType QuestionType { get; set; }
 
 

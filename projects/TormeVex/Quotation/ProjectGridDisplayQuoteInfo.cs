@@ -4,6 +4,8 @@ namespace TormeVex.Quotation
 {
     public class ProjectGridDisplayQuoteInfo
     {
+        public ProjectTreeFieldValues OtherDisplayValues { get; } = new ProjectTreeFieldValues();
+
         public ScheduledStatus ManufacturingStatus { get; set; }
 
         public Guid QuoteID { get; set; }

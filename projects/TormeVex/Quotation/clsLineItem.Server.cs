@@ -6,6 +6,20 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class clsLineItem
     {
+        /// <summary>Whether the line has any tax data (a field of LineItemsTaxes) to save.</summary>
+        public bool HasLineItemsTaxesData()
+        {
+            foreach (System.Reflection.PropertyInfo property in GetType().GetProperties())
+            {
+                if (property.Name.Contains("Tax") && property.PropertyType.IsValueType && property.GetIndexParameters().Length == 0
+                    && !property.GetValue(this).Equals(Activator.CreateInstance(property.PropertyType)))
+                    return true;
+                if (property.Name.Contains("Tax") && property.PropertyType == typeof(string) && !string.IsNullOrEmpty((string)property.GetValue(this)))
+                    return true;
+            }
+            return false;
+        }
+
         public StopTypeEnum StopType { get; set; }
 
         public LineItemDrawingList AdditionalDrawings { get; set; } = new LineItemDrawingList();
@@ -241,7 +255,7 @@ namespace TormeVex.Quotation
         public bool SpecialOrderGrilles { get; set; }
         public bool SpecialOrderAccessory { get; set; }
         public bool SpecialOrderOther { get; set; }
-        public int SpecialOrderLeadTime { get; set; }
+        public int? SpecialOrderLeadTime { get; set; }
         public CustomerPricingOptions CustomerPricingOption { get; set; }
     }
 }

@@ -6,6 +6,13 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class clsLineItemMaster
     {
+        /// <summary>Throws when raiseExceptionOnFailure and the master's unit configuration is not loaded.</summary>
+        public void EnsureUnitConfigurationLoaded(bool raiseExceptionOnFailure)
+        {
+            if (!IsUnitConfigurationLoaded && raiseExceptionOnFailure)
+                throw new InvalidOperationException("The unit configuration of line item master " + LineItemMasterID + " is not loaded.");
+        }
+
         public TouchQuoteLineItemMasterInformation TouchQuote { get; set; } = new TouchQuoteLineItemMasterInformation();
         public List<FENMEROWebViewOpening> ViewOpenings { get; set; } = new List<FENMEROWebViewOpening>();
         public MyBuildInformation MyBuild { get; set; } = new MyBuildInformation();
