@@ -1,4 +1,5 @@
 using System;
+using SeparationMode = TormeVex.SeparationMode;
 using System.Data;
 using System.Data.Common;
 using System.Data.SqlClient;

@@ -4,6 +4,7 @@ using System.Data.SqlClient;
 using System.Data.SqlTypes;
 using ZALDETIA.ApplicationConfiguration;
 using TormeVex;
+using SeparationMode = TormeVex.SeparationMode;
 using TormeVex.NameValue;
 using TormeVex.DealerVendor;
 using ZALDETIA.IDataAccess;

@@ -272,7 +272,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     promotion.Deleted
                 }, new JsonSerializerSettings { Formatting = Formatting.Indented });
 
-                SendUpdateMessage(ApiMessageKeyType.Promotion, promotion.ID.ToString(), apiEntityPath: "fenmero/v1/promotion", data: data, method: "POST");
+                SendUpdateMessage(ApiMessageKeyType.Promotion, promotion.ID.ToString(), path: "fenmero/v1/promotion", data: data, method: "POST");
             }
 			return true;
 		}
@@ -441,7 +441,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     promotion.SelectedOnQuoteHeader,
                     promotion.Deleted
                 }, new JsonSerializerSettings { Formatting = Formatting.Indented });
-                SendUpdateMessage(ApiMessageKeyType.Promotion, promotion.ID.ToString(), apiEntityPath: "fenmero/v1/promotion", data: data, method: "POST");
+                SendUpdateMessage(ApiMessageKeyType.Promotion, promotion.ID.ToString(), path: "fenmero/v1/promotion", data: data, method: "POST");
             }
             return true;
 		}

@@ -16,6 +16,7 @@ using Newtonsoft.Json;
 // references within application
 using ZALDETIA.IDataAccess;
 using TormeVex;
+using SeparationMode = TormeVex.SeparationMode;
 using ZALDETIA.ApplicationConfiguration;
 using System.Data.SqlTypes;
 using DataTables = System.Collections.Generic.Dictionary<string, System.Data.DataTable>;

@@ -416,7 +416,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 							}
 							// The list itself is assigned, so later rows appending to oExtraFields
 							// also change oQD.ExtraFields.
-							oQD.ExtraFields = oExtraFields;
+							oQD.ExtraFields = (string[])oExtraFields.ToArray(typeof(string));
 
 							//Quote Location, Status and Markup Types
 							if (oDataReader["QuoteLocation"] != System.DBNull.Value)

@@ -39,7 +39,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				sqlConnection.Open();
 				using (SqlCommand sqlCommand = new SqlCommand("LoadQuoteV2", sqlConnection))
 				{
-					sqlCommand.CommandTimeout = this.CommandTimeOut;
+					sqlCommand.CommandTimeout = CommandTimeOut;
 					sqlCommand.CommandType = CommandType.StoredProcedure;
 					SqlParameter value = new SqlParameter("@QuoteID", oQD.QuotationID);
 					sqlCommand.Parameters.Add(value);
@@ -582,7 +582,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 								}
 								arrayList.Add(item);
 							}
-							oQD.ExtraFields = arrayList;
+							oQD.ExtraFields = (string[])arrayList.ToArray(typeof(string));
 							object obj94 = sqlDataReader["QuoteLocation"];
 							if (obj94 != DBNull.Value)
 							{

@@ -634,7 +634,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 p++;
                 obj = myReader[p - 1];
                 EFColl.Add(obj != System.DBNull.Value ? obj.ToString() : string.Empty);
-                oLI.ExtraFields = EFColl;
+                oLI.ExtraFields = (string[])EFColl.ToArray(typeof(string));
 
                 p++;
                 obj = myReader[p - 1];

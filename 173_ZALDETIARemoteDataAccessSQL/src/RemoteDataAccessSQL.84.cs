@@ -586,7 +586,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     byte[] bytHashedValue = null;
 
                     // Get the Salt for this user from the database
-                    bytSalt = this.GetSavedSaltForUser(UserID, sqlConnection);
+                    bytSalt = GetSavedSaltForUser(UserID, sqlConnection);
                     // With no saved salt the hashed value stays null and is passed as a null
                     // parameter to GetGroups.
                     if (bytSalt != null)

@@ -5,7 +5,7 @@ namespace TormeVex
     public class AttributeDisplayRow
     {
         public string UnitNumber { get; set; }
-        public List<TormeVex.AttributeDisplayRecord> AttributeDisplay { get; set; }
+        public List<TormeVex.AttributeDisplayRecord> AttributeDisplay { get; set; } = new List<AttributeDisplayRecord>();
 
     }
 }

@@ -4,7 +4,7 @@ using System.Collections.Generic;
 namespace TormeVex
 {
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
-    public partial struct ConfiguratorStruct
+    public partial class ConfiguratorStruct
     {
         public string AssemblyName { get; set; }
         public string ClassName { get; set; }

@@ -1,7 +1,7 @@
 namespace TormeVex
 {
     /// <summary>The configurator and PK version a line is configured with.</summary>
-    public partial struct ConfiguratorStruct
+    public partial class ConfiguratorStruct
     {
     }
 }

@@ -4,6 +4,11 @@ namespace TormeVex
 {
     public class HistoryEntryLineItem : Quotation.HistoryEntry
     {
+        public HistoryEntryLineItem()
+        {
+            ID = Guid.NewGuid();
+        }
+
         public HistoryEntryLineItem(LineItemHistoryTypes lineItemHistoryType)
         {
             ID = Guid.NewGuid();
@@ -19,7 +24,7 @@ namespace TormeVex
         public int NewMasterNumber { get; set; }
         public Guid QuoteID { get; set; }
         public Guid QuoteHistoryID { get; set; }
-        public HistoryEntryDetailHeaderList HistoryEntryDetailHeaderList { get; set; }
+        public Quotation.HistoryEntryDetailHeaderList HistoryEntryDetailHeaderList { get; set; }
         public int OldMasterNumber { get; set; }
         public int NewMinorNumber { get; set; }
         public int OldMinorNumber { get; set; }

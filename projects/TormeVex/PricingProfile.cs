@@ -4,6 +4,14 @@ namespace TormeVex
 {
     public class PricingProfile
     {
+        /// <summary>What a pricing profile is associated with.</summary>
+        public enum AssociationTypes
+        {
+            Client,
+            ClientGrouping,
+            User
+        }
+
         public Preferences.clsPreferencesList ProfilePreferenceGroups { get; set; } = new Preferences.clsPreferencesList();
 
         public List<TormeVex.PricingProfileAssociation> ProfileAssociations { get; set; }

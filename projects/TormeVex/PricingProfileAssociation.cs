@@ -4,7 +4,7 @@ namespace TormeVex
 {
     public class PricingProfileAssociation
     {
-        public string AssociationType { get; set; }
+        public PricingProfile.AssociationTypes AssociationType { get; set; }
 
         public Guid AssociationID { get; set; }
 

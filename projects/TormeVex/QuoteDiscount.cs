@@ -4,6 +4,17 @@ namespace TormeVex
 {
     public class QuoteDiscount
     {
+        /// <summary>Writes the discount as a QuoteDiscount element; withValues adds its value and what it applies to.</summary>
+        public void GetSerialization(System.Xml.XmlWriter writer, bool withValues)
+        {
+            writer.WriteStartElement("QuoteDiscount");
+            writer.WriteAttributeString("PriceLevel", PriceLevel.ToString());
+            writer.WriteAttributeString("ValueType", ValueType.ToString());
+            if (withValues)
+                writer.WriteString(ModelData.ToXml(this));
+            writer.WriteEndElement();
+        }
+
         public QuoteDiscountPriceLevel PriceLevel { get; set; }
         public QuoteDiscountValueType ValueType { get; set; }
 

@@ -12,8 +12,8 @@ namespace TormeVex
         public string Description { get; set; }
         public string IntegrationID { get; set; }
         public DateTime Date { get; set; }
-        public int PaymentType { get; set; }
-        public int PaymentStatus { get; set; }
-        public int VoidStatus { get; set; }
+        public PaymentTypes PaymentType { get; set; }
+        public TransactionStatuses PaymentStatus { get; set; }
+        public TransactionStatuses VoidStatus { get; set; }
     }
 }

@@ -1,11 +1,8 @@
-using System;
-using System.Collections.Generic;
 namespace TormeVex
 {
     public class RapidResponseReason
     {
         public int ID { get; set; }
         public string Name { get; set; }
-
     }
 }

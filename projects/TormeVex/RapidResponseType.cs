@@ -1,9 +1,8 @@
 namespace TormeVex
 {
-    public enum RapidResponseType
+    public class RapidResponseType
     {
-        ID,
-        Name,
-
+        public int ID { get; set; }
+        public string Name { get; set; }
     }
 }

@@ -18,7 +18,7 @@ namespace TormeVex
             return string.Compare(x.QuoteName, y.QuoteName, StringComparison.CurrentCulture);
         }
 
-        public clsTemplate Template { get; set; }
+        public Quotation.Quote Template { get; set; }
         public string QuoteName { get; set; }
 
     }

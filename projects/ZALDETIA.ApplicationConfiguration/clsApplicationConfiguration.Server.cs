@@ -24,7 +24,7 @@ namespace ZALDETIA.ApplicationConfiguration
         public string AddressReplaceTextForBilling { get; set; }
         public string CustomStoredProcedureToExecuteOnProjectSQLSave { get; set; }
         public string QuoteArchiveSearchFields { get; set; }
-        public string SeparationMode { get; set; }
+        public TormeVex.SeparationMode.SeparationMode SeparationMode { get; set; }
         public TormeVex.BrandFilterType BrandFilter { get; set; }
         public string LineItemNotesFieldForReleaseScreensShippingInstructions { get; set; }
 

@@ -12,7 +12,6 @@ global using AttachmentHashCodeList = ZALDETIA.RemoteDataAccess.AttachmentHashCo
 global using SinkCreationData = ZALDETIA.RemoteDataAccessSQL.CustomSinks.SinkCreationData;
 global using BaseCustomSink = ZALDETIA.RemoteDataAccessSQL.CustomSinks.BaseCustomSink;
 global using IDataAccess = ZALDETIA.IDataAccess;
-global using SeparationMode = TormeVex.SeparationMode;
 // The stock unit hashing methods (Off, Shop, Full, ExactUnitConfiguration), by the name the pieces give them.
 global using ZensaVik = TormeVex.StockUnits.StockUnitHashMethods;
 global using EncryptionTripleDES = TormeVex.EncryptionTripleDES;

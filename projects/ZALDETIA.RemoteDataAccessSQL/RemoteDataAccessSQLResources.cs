@@ -23,6 +23,11 @@ namespace ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQLResources
             get { return "Line item copied from an unsaved quote"; }
         }
 
+        public static string QuoteCopiedFromUnsavedQuote
+        {
+            get { return "Copied from an unsaved {0}"; }
+        }
+
         public static string QuoteCopiedFrom
         {
             get { return "Quote copied from quote {0}"; }

@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System;
 using System.Globalization;
 using System.Xml;
@@ -12,6 +13,12 @@ namespace TormeVex.NameValue
     [Serializable]
     public partial class clsNameValueVisible : AWTSBinarySerialization, ICloneable
     {
+        public clsNameValueVisible(string name, string value)
+        {
+            Name = name;
+            Value = value;
+        }
+
         private const short m_iBinarySerializeVersion = 1;
 
         public clsNameValueVisible() : this(string.Empty, "0", true, false, false) { }

@@ -4,6 +4,9 @@ namespace TormeVex.PKConformanceRules
 {
     public class PKConformanceRuleParameter
     {
+        public string Name { get; set; }
+        public decimal Value { get; set; }
+
         /// <summary>Takes the values of the columns named as its properties.</summary>
         public void FillFromDataReader(System.Data.IDataRecord record)
         {

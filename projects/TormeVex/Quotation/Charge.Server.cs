@@ -6,6 +6,9 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class Charge
     {
+        public List<InstallationRange> MaterialRanges { get; set; } = new List<InstallationRange>();
+        public List<InstallationRange> LaborRanges { get; set; } = new List<InstallationRange>();
+
         public InstallationTaxSelections CustomerTaxSelection { get; set; }
         public InstallationMaterialTypes DealerMaterialType { get; set; }
         public InstallationLaborTypes DealerLaborType { get; set; }

@@ -6,6 +6,28 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class clsLineItem
     {
+        public string CustomerIntegrationID { get; set; }
+
+        /// <summary>Whether the customer price was set by hand rather than priced.</summary>
+        public bool HasCustomerPriceOverride()
+        {
+            return CustomerPrice != OriginalCustomerPrice;
+        }
+
+        /// <summary>Whether the line is or was a special order (a special order flag or date is set).</summary>
+        public bool HasSpecialOrderData()
+        {
+            foreach (System.Reflection.PropertyInfo property in GetType().GetProperties())
+            {
+                if (!property.Name.StartsWith("SpecialOrder") || property.GetIndexParameters().Length != 0)
+                    continue;
+                object value = property.GetValue(this);
+                if (value is bool flag && flag || value is DateTime date && date != DateTime.MinValue || value is string text && text.Length > 0)
+                    return true;
+            }
+            return false;
+        }
+
         /// <summary>Whether the line has any tax data (a field of LineItemsTaxes) to save.</summary>
         public bool HasLineItemsTaxesData()
         {

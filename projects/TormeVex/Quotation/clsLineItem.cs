@@ -24,7 +24,7 @@ namespace TormeVex.Quotation
         public clsPOLineItem POLineItem { get; set; }
 
         /// <summary>The user-defined fields of the line item (index 0 to 11 are used), empty until set.</summary>
-        public string[] ExtraFields { get; } = Enumerable.Repeat(string.Empty, 12).ToArray();
+        public string[] ExtraFields { get; set; } = Enumerable.Repeat(string.Empty, 12).ToArray();
 
         /// <summary>The line item's notes XML (notes/note1 .. note6), empty when it has none.</summary>
         public string LINotes { get; set; } = string.Empty;
@@ -33,7 +33,7 @@ namespace TormeVex.Quotation
         public double Quantity { get; set; }
         public List<LineItemWarranty> Warranties { get; } = new List<LineItemWarranty>();
 
-        public List<clsLineItem> LineItems { get; } = new List<clsLineItem>();
+        public List<clsLineItem> LineItems { get; set; } = new List<clsLineItem>();
 
         public LineItemSourceType LineItemSourceType { get; set; }
         public bool QuantityCanHaveDecimal { get; set; }

@@ -6,6 +6,27 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class clsLineItemMaster
     {
+        /// <summary>
+        /// Clears what a copy must not keep: with newIDs new IDs for the master and its lines, and
+        /// each flag clears the matching data (integration, order, drawing, pricing, history).
+        /// </summary>
+        public void ResetFieldsForCopy(bool newIDs, bool clearIntegration, bool clearOrderData, bool clearDrawings, bool keepPricing, bool clearHistory)
+        {
+            if (newIDs)
+            {
+                LineItemMasterID = Guid.NewGuid();
+                foreach (clsLineItem line in LineItems)
+                    line.LineItemID = Guid.NewGuid();
+            }
+            if (clearIntegration)
+                IntegrationID = null;
+            if (clearDrawings)
+            {
+                UnitDrawingHashCode = null;
+                SerializedDrawingPrimesNative = null;
+            }
+        }
+
         /// <summary>Throws when raiseExceptionOnFailure and the master's unit configuration is not loaded.</summary>
         public void EnsureUnitConfigurationLoaded(bool raiseExceptionOnFailure)
         {

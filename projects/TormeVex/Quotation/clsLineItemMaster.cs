@@ -235,6 +235,7 @@ namespace TormeVex.Quotation
         public byte[] UnitConfigurationNative
         {
             get { return UnitConfiguration == null ? null : Zip.ZipData(UnitConfiguration); }
+            set { UnitConfiguration = value == null ? null : Zip.UnZipData(value); }
         }
 
         public byte[] SerializedDrawingPrimesNative { get; set; }

@@ -28,7 +28,7 @@ namespace TormeVex.Quotation
             {
                 foreach (QuotePayment payment in QuotePayments)
                 {
-                    if (includeIncomplete || payment.PaymentStatus != 0)
+                    if (includeIncomplete || payment.PaymentStatus == TransactionStatuses.SUCCESS_OR_APPROVED)
                         total += (double)payment.Amount;
                 }
             }

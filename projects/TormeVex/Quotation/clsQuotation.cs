@@ -55,7 +55,7 @@ namespace TormeVex.Quotation
         public Guid QuoteVerificationStatusModifiedUserID { get; set; }
 
         /// <summary>The ten user-defined fields of the quote.</summary>
-        public string[] ExtraFields { get; } = new string[10];
+        public string[] ExtraFields { get; set; } = new string[10];
 
         /// <summary>How this quote came from its parent.</summary>
         public ChildQuoteTypes ChildType { get; set; }

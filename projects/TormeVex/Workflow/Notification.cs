@@ -35,6 +35,6 @@ namespace TormeVex
         public DateTime TargetDate { get; set; }
 
         /// <summary>The notifications this one triggers.</summary>
-        public NotificationList NotificationList { get; } = new NotificationList();
+        public NotificationList NotificationList { get; set; } = new NotificationList();
     }
 }

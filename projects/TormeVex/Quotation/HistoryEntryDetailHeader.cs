@@ -1,7 +1,6 @@
 using System.Collections.Generic;
-using TormeVex.Quotation;
 
-namespace TormeVex
+namespace TormeVex.Quotation
 {
     /// <summary>The changes of one history group: each field's old and new value.</summary>
     public class HistoryEntryDetailHeader
