@@ -14,6 +14,7 @@ namespace PrineDex
     [DataContract]
     public class CALRILINQuoteTask
     {
+        public bool IsSilentProcess { get; set; }
         /// <summary>
         /// Parent and child task lists are created once in the constructor and exposed without
         /// setters, so callers change their contents in place.

@@ -56,8 +56,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
 					Tax2 = Double.Parse(rdr[STD_LIM_FIELDS].ToString()),
 					Tax3 = Double.Parse(rdr[14].ToString()),
 					Tax4 = Double.Parse(rdr[15].ToString()),
-					DealerExtendedPrice = Convert.ToDouble(rdr[16]),
-					CustomerExtendedPrice = Convert.ToDouble(rdr[17]),
+					DealerExtendedPrice = Convert.ToDecimal(rdr[16]),
+					CustomerExtendedPrice = Convert.ToDecimal(rdr[17]),
 					CustomerIsTaxable = rdr.GetBoolean(18),
 					DealerIsTaxable = rdr.GetBoolean(19),
 					CustomerChargeQuantity = rdr.GetDecimal(20)
@@ -81,8 +81,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 oIC.ApplyMarkups = rdr.GetBoolean(NumberOfExtraFields);
                 oIC.ApplyDealerMarkups = rdr.GetBoolean(26);
 
-				oIC.TotalDealerPrice = Convert.ToDouble(rdr[27]);
-				oIC.TotalCustomerPrice = Convert.ToDouble(rdr[28]);
+				oIC.TotalDealerPrice = Convert.ToDecimal(rdr[27]);
+				oIC.TotalCustomerPrice = Convert.ToDecimal(rdr[28]);
 				oIC.Invoiceable = rdr.GetBoolean(29);
 
                 // STD_QUOTE_FIELDS is used as ordinal 30 in sequence here. A NULL leaves

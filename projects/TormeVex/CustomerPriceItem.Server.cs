@@ -6,8 +6,8 @@ namespace TormeVex
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class CustomerPriceItem
     {
-        public string TieredThresholdType { get; set; }
-        public string Type { get; set; }
+        public TieredThresholdTypes TieredThresholdType { get; set; }
+        public Types Type { get; set; }
 
         public int ID { get; set; }
         public bool ManuallyApplied { get; set; }

@@ -7,10 +7,10 @@ namespace TormeVex
     public partial class PKTestingQAError
     {
         public string AnswerDisplayName { get; set; }
-        public int? AnswerID { get; set; }
+        public Guid? AnswerID { get; set; }
         public string ErrorType { get; set; }
         public string PreviousAnswerDisplayName { get; set; }
-        public int? PreviousAnswerID { get; set; }
+        public Guid? PreviousAnswerID { get; set; }
         public string QuestionDisplayName { get; set; }
         public string QuestionGroupDisplayName { get; set; }
         public Guid QuestionID { get; set; }

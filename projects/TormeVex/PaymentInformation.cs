@@ -32,7 +32,7 @@ namespace TormeVex
         public string PaymentNotes { get; set; }
         public string AuthorizationNumber { get; set; }
         public string AccountNumber { get; set; }
-        public PaymentMethod PaymentMethod { get; set; }
+        public PaymentMethodEnum PaymentMethod { get; set; }
         public CreditCardTypes CreditCardType { get; set; }
         public string SubscriptionId { get; set; }
 

@@ -2,5 +2,6 @@ namespace TormeVex
 {
     public enum PaymentMethodEnum
     {
+        NotSet,
     }
 }

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex
 {
-    public class clsTemplate
+    public class clsTemplate : Quotation.Quote
     {
         public int ID { get; set; }
         public string Name { get; set; }

@@ -6,8 +6,6 @@ global using CommonLibrary = TormeVex;
 global using ParadigmPlus = WeltaRia;
 global using NameValue = TormeVex.NameValue;
 global using Quotation = TormeVex.Quotation;
-// The attachment hash codes the client holds, as the quote web service's data access (042) keeps them.
-global using AttachmentHashCodeList = ZALDETIA.RemoteDataAccess.AttachmentHashCodeList;
 // The older sinks of namespace WeltaRia read their settings as the newer CustomSinks do.
 global using SinkCreationData = ZALDETIA.RemoteDataAccessSQL.CustomSinks.SinkCreationData;
 global using BaseCustomSink = ZALDETIA.RemoteDataAccessSQL.CustomSinks.BaseCustomSink;
@@ -15,3 +13,5 @@ global using IDataAccess = ZALDETIA.IDataAccess;
 // The stock unit hashing methods (Off, Shop, Full, ExactUnitConfiguration), by the name the pieces give them.
 global using ZensaVik = TormeVex.StockUnits.StockUnitHashMethods;
 global using EncryptionTripleDES = TormeVex.EncryptionTripleDES;
+// The quote and deposit payment methods (PaymentInformation.PaymentMethod), by the name 70.cs gives them.
+global using PaymentMethod = TormeVex.PaymentMethodEnum;

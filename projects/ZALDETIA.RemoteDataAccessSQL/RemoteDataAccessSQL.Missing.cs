@@ -244,7 +244,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <summary>The search result's vendor quotes, as the quote's.</summary>
         private void LoadDealerVendorQuotesForSearch(QuoteSearchResult quote, SqlConnection conn)
         {
-            quote.DealerVendors = LoadDealerVendors(quote.QuoteID, conn);
+            quote.DealerVendors = LoadDealerVendors(quote.QuotationID, conn);
         }
 
         /// <summary>The names of the vendors of the search result's vendor quotes that are not on this server (DealerVendors).</summary>

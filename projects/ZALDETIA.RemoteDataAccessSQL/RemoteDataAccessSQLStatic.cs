@@ -46,10 +46,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
         }
 
         /// <summary>
-        /// Adds the master's line items to the list as a tree (each line with the lines whose
-        /// ParentLineItemID it is) and returns the list.
+        /// The master's line items as a tree (each line with the lines whose ParentLineItemID it
+        /// is); their IDs are also added to lineItemIDs, in line number order.
         /// </summary>
-        public static LineItemIDList GetLineItemIDListForUnitConfigConversion(SqlConnection connection, int commandTimeout, Guid lineItemMasterID, ref LineItemIDList lineItemIDList)
+        public static LineItemIDList GetLineItemIDListForUnitConfigConversion(SqlConnection connection, int commandTimeout, Guid lineItemMasterID, ref List<Guid> lineItemIDs)
         {
             List<KeyValuePair<Guid, Guid>> lines = new List<KeyValuePair<Guid, Guid>>();
             using (SqlCommand command = new SqlCommand("SELECT LineItemID, ParentLineItemID FROM LineItems WHERE LineItemMasterID = @LineItemMasterID ORDER BY Number", connection))
@@ -62,8 +62,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         lines.Add(new KeyValuePair<Guid, Guid>(reader.GetGuid(0), reader.IsDBNull(1) ? Guid.Empty : reader.GetGuid(1)));
                 }
             }
-            AddChildren(lineItemIDList, lines, Guid.Empty);
-            return lineItemIDList;
+            if (lineItemIDs == null)
+                lineItemIDs = new List<Guid>();
+            foreach (KeyValuePair<Guid, Guid> line in lines)
+                lineItemIDs.Add(line.Key);
+            LineItemIDList tree = new LineItemIDList();
+            AddChildren(tree, lines, Guid.Empty);
+            return tree;
         }
 
         private static void AddChildren(LineItemIDList list, List<KeyValuePair<Guid, Guid>> lines, Guid parentID)

@@ -13,7 +13,7 @@ namespace TormeVex.Quotation
         public decimal DealerLaborPrice { get; set; }
         public decimal DealerMaterialPrice { get; set; }
         public decimal DealerChargeQuantity { get; set; } = 1;
-        public int DealerTaxSelection { get; set; }
+        public InstallationTaxSelections DealerTaxSelection { get; set; }
 
         /// <summary>The dealer price of the charge for one unit of the line.</summary>
         public decimal TotalDealerPrice { get; set; }

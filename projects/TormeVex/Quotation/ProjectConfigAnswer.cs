@@ -5,7 +5,7 @@ namespace TormeVex.Quotation
     public class ProjectConfigAnswer
     {
         public int QuestionID { get; set; }
-        public Guid? AnswerID { get; set; }
+        public int? AnswerID { get; set; }
         public string AnswerValue { get; set; }
         public bool Deleted { get; set; }
 

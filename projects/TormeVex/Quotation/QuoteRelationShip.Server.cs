@@ -8,7 +8,7 @@ namespace TormeVex.Quotation
     {
         public string ChildQuoteName { get; set; }
         public int SortOrderPosition { get; set; }
-        public double TotalCustomerPrice { get; set; }
+        public decimal TotalCustomerPrice { get; set; }
         public QuoteStatus Status { get; set; }
         public decimal TotalCustomerDiscountAmount { get; set; }
         public string IntegrationStatus { get; set; }

@@ -7,6 +7,16 @@ namespace TormeVex.Quotation
     /// <summary>A quote line: the master, the line items and sub-lines under it, and its drawings.</summary>
     public partial class clsLineItemMaster
     {
+        public clsLineItemMaster()
+        {
+        }
+
+        /// <summary>A master with the line number.</summary>
+        public clsLineItemMaster(int number)
+        {
+            Number = number;
+        }
+
         public Guid LineItemMasterID { get; set; } = Guid.NewGuid();
 
         public string LineItemMasterName { get; set; }

@@ -42,11 +42,9 @@ namespace TormeVex
         public List<int> ChildTasks { get; } = new List<int>();
 
         /// <summary>
-        /// Whether changes it causes apply without showing them. Read-only here: PrineDex's
-        /// CALRILINQuoteTask.ConvertToQuoteTask copies every writable property by name, and that
-        /// class has none of this name.
+        /// Whether changes it causes apply without showing them.
         /// </summary>
-        public bool IsSilentProcess { get; }
+        public bool IsSilentProcess { get; set; }
 
         /// <summary>The inclusive last day: StartDay 10, Length 3 and 1 unavailable day give 13.</summary>
         public int EndDay

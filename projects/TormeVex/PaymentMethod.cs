@@ -1,7 +1,0 @@
-namespace TormeVex
-{
-    public enum PaymentMethod
-    {
-        NotSet,
-    }
-}
