@@ -15,7 +15,30 @@ namespace WeltaRia.WebCommon.Encryption
             get { return Encoding.GetEncoding(1252); }
         }
 
-        public byte[] Bytes { get; private set; }
+        public byte[] Bytes { get; set; }
+
+        /// <summary>No bytes yet (Bytes is set later).</summary>
+        public Data()
+        {
+            Bytes = new byte[0];
+        }
+
+        /// <summary>
+        /// The text in Windows-1252 when that code page holds every character of it, else in
+        /// UTF-8 (so passwords of older services keep their bytes).
+        /// </summary>
+        public static Data EncodeAsCodePage1252OrUTF8BasedOnData(string text)
+        {
+            Encoding strict = Encoding.GetEncoding(1252, EncoderFallback.ExceptionFallback, DecoderFallback.ExceptionFallback);
+            try
+            {
+                return new Data(strict.GetBytes(text));
+            }
+            catch (EncoderFallbackException)
+            {
+                return new Data(text, Encoding.UTF8);
+            }
+        }
 
         public Data(byte[] bytes)
         {

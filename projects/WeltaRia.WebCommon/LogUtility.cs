@@ -17,6 +17,16 @@ namespace WeltaRia.Log
             DEBUG
         }
 
+        /// <summary>The lowest severity a log writes, as the server data access names it.</summary>
+        public enum ErrorSeverityLevel
+        {
+            Debug
+        }
+
+        public LogUtility(string logDirectory, string logFileName, bool useBlockLock, ErrorSeverityLevel defaultLevel) : this(logDirectory, logFileName, useBlockLock)
+        {
+        }
+
         public LogUtility(string logDirectory, string logFileName) : this(logDirectory, logFileName, false)
         {
         }

@@ -5,5 +5,12 @@ namespace WeltaRia.WebCommon
     /// <summary>The PK vendors that a data access reads from the PKVendors table.</summary>
     public class PKVendorList : List<PKVendor>
     {
+        public PKVendorList()
+        {
+        }
+
+        public PKVendorList(int capacity) : base(capacity)
+        {
+        }
     }
 }

@@ -28,6 +28,8 @@ namespace WeltaRia.WebCommon
         Canceled,
         SupportIssue,
         ReturnCodesComplete,
+        DataFailure,
+        NoRecordsFound,
         KeyExchangeSuccess = Success,
         SUCCESSFUL = Success,
     }

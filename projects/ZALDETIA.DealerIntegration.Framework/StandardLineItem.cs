@@ -6,6 +6,9 @@ namespace ZALDETIA.DealerIntegration.Framework
     /// <summary>A line item of the standard quote, with its child line items.</summary>
     public class StandardLineItem
     {
+        /// <summary>The extra fields the server data access adds for the dealer.</summary>
+        public AdditionalFieldList AdditionalFields { get; set; } = new AdditionalFieldList();
+
         public Guid LineItemID { get; set; }
         public int LineNumber { get; set; }
         public int LineItemOrder { get; set; }

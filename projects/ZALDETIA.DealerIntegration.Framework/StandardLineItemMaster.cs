@@ -5,12 +5,15 @@ namespace ZALDETIA.DealerIntegration.Framework
     /// <summary>A line item master of the standard quote: its totals, brand and line items.</summary>
     public class StandardLineItemMaster
     {
+        /// <summary>The extra fields the server data access adds for the dealer.</summary>
+        public AdditionalFieldList AdditionalFields { get; set; } = new AdditionalFieldList();
+
         public Guid LineItemMasterID { get; set; }
         public int LineNumber { get; set; }
         public int ItemID { get; set; }
         public bool Canceled { get; set; }
         public bool Deleted { get; set; }
-        public float Quantity { get; set; }
+        public double Quantity { get; set; }
         public byte[] SerializedDrawingPrimesNative { get; set; }
         public byte[] UnitConfigurationNative { get; set; }
         public double TotalDealerPrice { get; set; }

@@ -8,6 +8,9 @@ namespace ZALDETIA.DealerIntegration.Framework
     /// <summary>The quote as a dealer integration takes it: header, totals, payments and line item masters.</summary>
     public class StandardQuote
     {
+        /// <summary>The extra fields the server data access adds for the dealer.</summary>
+        public AdditionalFieldList AdditionalFields { get; set; } = new AdditionalFieldList();
+
         public Guid QuoteID { get; set; }
         public Guid UserID { get; set; }
         public string ApplicationName { get; set; }

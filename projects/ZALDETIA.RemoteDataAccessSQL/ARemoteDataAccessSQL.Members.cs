@@ -134,6 +134,7 @@ namespace ZALDETIA.IDataAccess
 namespace ZALDETIA.IDataAccess
 {
     using System;
+    using SeparationMode = TormeVex.SeparationMode;
     using System.Data;
     using System.Data.Common;
     using System.Data.SqlClient;
@@ -373,6 +374,7 @@ namespace ZALDETIA.IDataAccess
     using System.Data.SqlTypes;
     using ZALDETIA.ApplicationConfiguration;
     using TormeVex;
+    using SeparationMode = TormeVex.SeparationMode;
     using TormeVex.NameValue;
     using TormeVex.DealerVendor;
     using ZALDETIA.IDataAccess;
@@ -1882,6 +1884,7 @@ namespace ZALDETIA.IDataAccess
     using Newtonsoft.Json;
     using ZALDETIA.IDataAccess;
     using TormeVex;
+    using SeparationMode = TormeVex.SeparationMode;
     using ZALDETIA.ApplicationConfiguration;
     using System.Data.SqlTypes;
     using ZALDETIA.RemoteDataAccessSQL;
