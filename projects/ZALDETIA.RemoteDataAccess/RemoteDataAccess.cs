@@ -1,6 +1,7 @@
 using System;
 using System.Text;
 using System.Xml;
+using TormeVex;
 using TormeVex.NameValue;
 using TormeVex.Quotation;
 using WeltaRia.WebCommon;
@@ -113,7 +114,7 @@ namespace ZALDETIA.RemoteDataAccess
             using (sQuoteService.QuoteService oService = CreateQuoteService())
             {
                 eResult = oService.GetQuoteFromServerUpdatesOnly(QuoteID, LoadLineItems, HeldQuoteSerialization, DrawingComparison, UnitConfigurationComparison,
-                    AttachmentHashCodes.ToArray(), ref sQuote, ref sHeader, ref Log);
+                    AttachmentHashCodes.ConvertAll(a => a.HashCode).ToArray(), ref sQuote, ref sHeader, ref Log);
             }
             if (eResult == ReturnCodes.Success)
             {

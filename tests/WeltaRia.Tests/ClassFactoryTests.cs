@@ -4,6 +4,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using Microsoft.CSharp;
+using TormeVex;
 using TormeVex.Brands;
 using WeltaRia;
 using Xunit;

@@ -1,9 +1,0 @@
-namespace WeltaRia.LineItemOptions
-{
-    /// <summary>LineItemMaster.LineItemOptionsExtracted; 0 (or NULL) is still to be extracted.</summary>
-    public enum LineItemOptionsExtractedStatus
-    {
-        NotExtracted = 0,
-        Extracted = 1
-    }
-}
