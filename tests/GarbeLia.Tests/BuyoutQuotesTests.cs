@@ -16,7 +16,7 @@ namespace GarbeLia.Tests
     public class BuyoutQuotesTests
     {
         /// <summary>The server database: the quotes it holds, and the loads asked of it.</summary>
-        private class Server : ARemoteDataAccessSQL
+        private class Server : ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL
         {
             public readonly Dictionary<Guid, clsQuotation> Quotes = new Dictionary<Guid, clsQuotation>();
             public readonly List<QuoteRowSchemaVersions> Loads = new List<QuoteRowSchemaVersions>();
@@ -29,38 +29,6 @@ namespace GarbeLia.Tests
                 oQD.Status = stored.Status;
                 return true;
             }
-
-            public override bool LoadQuote(ref clsQuotation oQD) { throw new InvalidOperationException(); }
-            public override bool LoadQuote(ref clsQuotation oQD, string QuoteNumber) { throw new InvalidOperationException(); }
-            public override void LoadLineItemMaster(ref clsLineItemMaster oIM) { throw new InvalidOperationException(); }
-            public override bool AddSmartQuote(clsQuotation quote, Guid userID, out Guid quoteHistoryID) { throw new InvalidOperationException(); }
-            public override bool DeleteLineItemMaster(Guid oIMid, Guid QuoteID) { throw new InvalidOperationException(); }
-            public override string GetQuoteNumber(Guid QuoteID) { throw new InvalidOperationException(); }
-            public override string GetClientExtraField(Guid ClientID, int Field) { throw new InvalidOperationException(); }
-            public override List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName) { throw new InvalidOperationException(); }
-            public override int GetPublishVersion(int brandID, int pkVersion) { throw new InvalidOperationException(); }
-            public override ExcludedDatesList GetAllExcludedDates() { throw new InvalidOperationException(); }
-            public override List<int> GetLicenseIDsForUser(Guid userID, string applicationName) { throw new InvalidOperationException(); }
-            public override int GetLicenseIDForClient(Guid clientID, string applicationName) { throw new InvalidOperationException(); }
-            public override TormeVex.NameValue.NameGUIDList GetAllClientsForUser(Guid UserID, bool bManufacturer) { throw new InvalidOperationException(); }
-            public override bool AddSmartLineItemMaster(Guid QuoteID, clsLineItemMaster oIM, Guid quoteHistoryID, bool ForceSaveAllLines, DateTime? quoteLastModified, HistoryAction? overrideHistoryAction, QuoteHashCodeTypeVersion? quoteHashCodeTypeVersion) { throw new InvalidOperationException(); }
-            public override bool LockQuoteExclusive(Guid quoteID, Guid userID) { throw new InvalidOperationException(); }
-            public override string GetLockUserName(Guid QuoteID) { throw new InvalidOperationException(); }
-            public override LockReason QuoteLocked(Guid QuoteID) { throw new InvalidOperationException(); }
-            public override void UnlockQuote(Guid quoteID, Guid userID) { throw new InvalidOperationException(); }
-            public override WorkflowGroupList GetAllWorkflowGroups() { throw new InvalidOperationException(); }
-            public override TaskList GetAllTasks(bool customProcess) { throw new InvalidOperationException(); }
-            public override Workflow FindWorkflow(QuoteWFInfo oQuote) { throw new InvalidOperationException(); }
-            public override QuoteWFInfo GetQuoteWFInfo(Guid quoteID) { throw new InvalidOperationException(); }
-            public override bool SaveQuoteWFInfo(QuoteWFInfo oQuote) { throw new InvalidOperationException(); }
-            public override bool DeleteQuoteWFInfo(Guid quoteID) { throw new InvalidOperationException(); }
-            public override List<DateTime> GetWorkflowUnavailableDates(int licenseID) { throw new InvalidOperationException(); }
-            public override NotificationList GetNotificationsForUser(Guid userID, bool manufacturer) { throw new InvalidOperationException(); }
-            public override int GetNotificationsCountForUser(Guid userId, bool manufacturer) { throw new InvalidOperationException(); }
-            public override QuoteWFInfoList GetQuoteWFInfosForUser(Guid userID, bool manufacturer, int iStartIndex, int iPageLength, QuoteWFInfoSortOptions eOption) { throw new InvalidOperationException(); }
-            public override QuoteTaskList GetQuoteTasksForUser(Guid userID, bool manufacturer, List<int> groupIDs, bool bShowInactive, bool bShowFinished, int iStartIndex, int iPageLength, QuoteTaskSortOptions eOption) { throw new InvalidOperationException(); }
-            public override QuoteTaskList GetCustomProcessQuoteTasksForUser(Guid userID, bool manufacturer, List<int> groupIDs, List<int> brandIDs, List<int> salesTerritories) { throw new InvalidOperationException(); }
-            public override WorkflowTaskList GetCustomProcessTasksForUser(Guid userID, bool manufacturer, List<int> groupIDs) { throw new InvalidOperationException(); }
         }
 
         [Fact]

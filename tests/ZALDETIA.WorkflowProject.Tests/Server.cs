@@ -8,7 +8,7 @@ using ZALDETIA.IDataAccess;
 namespace ZALDETIA.WorkflowProject.Tests
 {
     /// <summary>The server database as the workflow uses it: one template, saved workflows, licence dates, groups, locks and quotes.</summary>
-    internal class Server : ARemoteDataAccessSQL
+    internal class Server : ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL
     {
         public const int LicenseID = 7;
         public Workflow Template = new Workflow();
@@ -43,7 +43,6 @@ namespace ZALDETIA.WorkflowProject.Tests
             }
             return false;
         }
-        public override void LoadLineItemMaster(ref clsLineItemMaster oIM) { throw new NotSupportedException(); }
 
         public override bool LockQuoteExclusive(Guid quoteID, Guid userID)
         {
@@ -55,7 +54,6 @@ namespace ZALDETIA.WorkflowProject.Tests
         }
 
         public override string GetLockUserName(Guid QuoteID) { return UserNames[Locks[QuoteID]]; }
-        public override LockReason QuoteLocked(Guid QuoteID) { throw new NotSupportedException(); }
 
         public override string GetQuoteNumber(Guid QuoteID)
         {
@@ -98,18 +96,5 @@ namespace ZALDETIA.WorkflowProject.Tests
             LastGroupIDs = groupIDs;
             return new QuoteTaskList();
         }
-
-        public override bool AddSmartQuote(clsQuotation quote, Guid userID, out Guid quoteHistoryID) { throw new NotSupportedException(); }
-        public override bool DeleteLineItemMaster(Guid oIMid, Guid QuoteID) { throw new NotSupportedException(); }
-        public override ExcludedDatesList GetAllExcludedDates() { throw new NotSupportedException(); }
-        public override List<int> GetLicenseIDsForUser(Guid userID, string applicationName) { throw new NotSupportedException(); }
-        public override TormeVex.NameValue.NameGUIDList GetAllClientsForUser(Guid UserID, bool bManufacturer) { throw new NotSupportedException(); }
-        public override bool AddSmartLineItemMaster(Guid QuoteID, clsLineItemMaster oIM, Guid quoteHistoryID, bool ForceSaveAllLines, DateTime? quoteLastModified, HistoryAction? overrideHistoryAction, QuoteHashCodeTypeVersion? quoteHashCodeTypeVersion) { throw new NotSupportedException(); }
-        public override TaskList GetAllTasks(bool customProcess) { throw new NotSupportedException(); }
-        public override NotificationList GetNotificationsForUser(Guid userID, bool manufacturer) { throw new NotSupportedException(); }
-        public override int GetNotificationsCountForUser(Guid userId, bool manufacturer) { throw new NotSupportedException(); }
-        public override QuoteWFInfoList GetQuoteWFInfosForUser(Guid userID, bool manufacturer, int iStartIndex, int iPageLength, QuoteWFInfoSortOptions eOption) { throw new NotSupportedException(); }
-        public override QuoteTaskList GetCustomProcessQuoteTasksForUser(Guid userID, bool manufacturer, List<int> groupIDs, List<int> brandIDs, List<int> salesTerritories) { throw new NotSupportedException(); }
-        public override WorkflowTaskList GetCustomProcessTasksForUser(Guid userID, bool manufacturer, List<int> groupIDs) { throw new NotSupportedException(); }
     }
 }

@@ -41,40 +41,10 @@ namespace ZALDETIA.ZALDETIAManager.Tests
         }
 
         /// <summary>The server database, which takes masters one by one.</summary>
-        private class Server : ARemoteDataAccessSQL
+        private class Server : ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL
         {
             public readonly List<object[]> Sent = new List<object[]>();
-            public override bool LoadQuote(ref clsQuotation oQD) { throw new InvalidOperationException(); }
-            public override bool LoadQuote(ref clsQuotation oQD, string QuoteNumber) { throw new InvalidOperationException(); }
-            public override bool LoadQuote(ref clsQuotation oQD, QuoteRowSchemaVersions Version) { throw new InvalidOperationException(); }
-            public override void LoadLineItemMaster(ref clsLineItemMaster oIM) { throw new InvalidOperationException(); }
-            public override bool AddSmartQuote(clsQuotation quote, Guid userID, out Guid quoteHistoryID) { throw new InvalidOperationException(); }
             public override bool DeleteLineItemMaster(Guid oIMid, Guid QuoteID) { return false; }
-            public override TormeVex.ExcludedDatesList GetAllExcludedDates() { throw new InvalidOperationException(); }
-            public override List<int> GetLicenseIDsForUser(Guid userID, string applicationName) { throw new InvalidOperationException(); }
-            public override int GetLicenseIDForClient(Guid clientID, string applicationName) { throw new InvalidOperationException(); }
-            public override TormeVex.NameValue.NameGUIDList GetAllClientsForUser(Guid UserID, bool bManufacturer) { throw new InvalidOperationException(); }
-            public override bool LockQuoteExclusive(Guid quoteID, Guid userID) { throw new InvalidOperationException(); }
-            public override string GetLockUserName(Guid QuoteID) { throw new InvalidOperationException(); }
-            public override LockReason QuoteLocked(Guid QuoteID) { throw new InvalidOperationException(); }
-            public override string GetQuoteNumber(Guid QuoteID) { throw new InvalidOperationException(); }
-            public override string GetClientExtraField(Guid ClientID, int Field) { throw new InvalidOperationException(); }
-            public override List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName) { throw new InvalidOperationException(); }
-            public override int GetPublishVersion(int brandID, int pkVersion) { throw new InvalidOperationException(); }
-            public override void UnlockQuote(Guid quoteID, Guid userID) { throw new InvalidOperationException(); }
-            public override TormeVex.WorkflowGroupList GetAllWorkflowGroups() { throw new InvalidOperationException(); }
-            public override TormeVex.TaskList GetAllTasks(bool customProcess) { throw new InvalidOperationException(); }
-            public override TormeVex.Workflow FindWorkflow(TormeVex.QuoteWFInfo oQuote) { throw new InvalidOperationException(); }
-            public override TormeVex.QuoteWFInfo GetQuoteWFInfo(Guid quoteID) { throw new InvalidOperationException(); }
-            public override bool SaveQuoteWFInfo(TormeVex.QuoteWFInfo oQuote) { throw new InvalidOperationException(); }
-            public override bool DeleteQuoteWFInfo(Guid quoteID) { throw new InvalidOperationException(); }
-            public override List<DateTime> GetWorkflowUnavailableDates(int licenseID) { throw new InvalidOperationException(); }
-            public override TormeVex.NotificationList GetNotificationsForUser(Guid userID, bool manufacturer) { throw new InvalidOperationException(); }
-            public override int GetNotificationsCountForUser(Guid userId, bool manufacturer) { throw new InvalidOperationException(); }
-            public override TormeVex.QuoteWFInfoList GetQuoteWFInfosForUser(Guid userID, bool manufacturer, int iStartIndex, int iPageLength, TormeVex.QuoteWFInfoSortOptions eOption) { throw new InvalidOperationException(); }
-            public override TormeVex.QuoteTaskList GetQuoteTasksForUser(Guid userID, bool manufacturer, List<int> groupIDs, bool bShowInactive, bool bShowFinished, int iStartIndex, int iPageLength, TormeVex.QuoteTaskSortOptions eOption) { throw new InvalidOperationException(); }
-            public override TormeVex.QuoteTaskList GetCustomProcessQuoteTasksForUser(Guid userID, bool manufacturer, List<int> groupIDs, List<int> brandIDs, List<int> salesTerritories) { throw new InvalidOperationException(); }
-            public override TormeVex.WorkflowTaskList GetCustomProcessTasksForUser(Guid userID, bool manufacturer, List<int> groupIDs) { throw new InvalidOperationException(); }
             public override bool AddSmartLineItemMaster(Guid QuoteID, clsLineItemMaster oIM, Guid quoteHistoryID, bool ForceSaveAllLines, DateTime? quoteLastModified, HistoryAction? overrideHistoryAction, QuoteHashCodeTypeVersion? quoteHashCodeTypeVersion)
             {
                 Sent.Add(new object[] { QuoteID, oIM, quoteHistoryID, ForceSaveAllLines, quoteLastModified, overrideHistoryAction, quoteHashCodeTypeVersion });
