@@ -1,3 +1,4 @@
+using System;
 using ZALDETIA.User;
 
 namespace ZALDETIA.ApplicationObject
@@ -21,6 +22,33 @@ namespace ZALDETIA.ApplicationObject
 
         /// <summary>The server database's data access.</summary>
         public ZALDETIA.IDataAccess.ARemoteDataAccessSQL RemoteDataAccessSQL { get; set; }
+
+        /// <summary>
+        /// Makes RemoteDataAccessSQL: the server database's data access on the configuration's
+        /// SQLServerConnectionString, working for the logged-in user, if any. The programs pass
+        /// true and the scheduler null; the parts do not say what the flag chose (its logging
+        /// wrapper is left out), so each value makes the same data access.
+        /// </summary>
+        public void CreateRemoteDataAccessSQL(bool? option)
+        {
+            global::ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL access = new global::ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL();
+            access.Initialize(null, AppConfig);
+            if (User != null)
+                access.UserID = User.UserID;
+            RemoteDataAccessSQL = access;
+        }
+
+        /// <summary>
+        /// Makes User the server database's user of that ID: its details and its merged security,
+        /// with its configurator security for that client (none when clientID is null).
+        /// </summary>
+        public void FillUserFromSqlServer(Guid userID, Guid? clientID)
+        {
+            clsUser user = new clsUser { UserID = userID };
+            ((global::ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL)RemoteDataAccessSQL).FillUserAndSecurity(user, clientID);
+            User = user;
+            RemoteDataAccessSQL.UserID = userID;
+        }
 
         /// <summary>The client's data access through the quote web service.</summary>
         public ZALDETIA.RemoteDataAccess.RemoteDataAccess RemoteDataAccess { get; set; }
