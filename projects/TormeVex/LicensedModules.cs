@@ -3,10 +3,9 @@ namespace TormeVex
     /// <summary>The modules a licence is given for; the name is the module key in the licence tables.</summary>
     public enum LicensedModules
     {
-        Configurator,
-        None,
-
         Quotes,
-        WarrantyPortal
+        WarrantyPortal,
+        Configurator,
+        None
     }
 }

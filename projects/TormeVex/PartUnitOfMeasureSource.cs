@@ -3,9 +3,8 @@ namespace TormeVex
     /// <summary>Which unit of measure a part's price is per; stored as a byte in the parts database.</summary>
     public enum PartUnitOfMeasureSource : byte
     {
-        NotSpecified,
-
         Undefined,
         PartCutUnitOfMeasure,
+        NotSpecified
     }
 }

@@ -4,8 +4,7 @@ namespace TormeVex
     /// contexts takes the positive ones).</summary>
     public enum UserContexts
     {
-        Order,
-
-        Dealer = 1
+        Dealer = 1,
+        Order
     }
 }

@@ -3,13 +3,12 @@ namespace ZALDETIA.ApplicationConfiguration
     /// <summary>The archive data an ArchiveConfiguraton connection string is asked for.</summary>
     public enum ArchiveDatabaseType
     {
-        eArchiveQuote,
-        eArchiveScans,
-        eArchiveProductStructure,
-
         BrabeRen,
         CalnoVio,
         TrackPoint,
-        FENMERO
+        FENMERO,
+        eArchiveQuote,
+        eArchiveScans,
+        eArchiveProductStructure
     }
 }

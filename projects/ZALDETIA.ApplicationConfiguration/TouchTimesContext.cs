@@ -6,13 +6,12 @@ namespace ZALDETIA.ApplicationConfiguration
     /// </summary>
     public enum TouchTimesContext
     {
+        Profile = 1,
+        Quote = 2,
+        Line = 3,
         All,
         Service,
         Component,
-        Problem,
-
-        Profile = 1,
-        Quote = 2,
-        Line = 3
+        Problem
     }
 }

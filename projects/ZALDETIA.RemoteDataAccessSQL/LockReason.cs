@@ -3,6 +3,9 @@ namespace ZALDETIA.IDataAccess
     /// <summary>Why a quote can or cannot be changed by the user, as the server tells it.</summary>
     public enum LockReason
     {
+        NotLocked,
+        /// <summary>The user keeps quotes only locally, so the server holds no lock for it.</summary>
+        ExternalUserAlwaysSaveQuotesLocalOnly,
         Archived,
         Unknown,
         CheckedOut,
@@ -12,10 +15,6 @@ namespace ZALDETIA.IDataAccess
         ForMe,
         Locked,
         Available,
-        ForOrderProcess,
-
-        NotLocked,
-        /// <summary>The user keeps quotes only locally, so the server holds no lock for it.</summary>
-        ExternalUserAlwaysSaveQuotesLocalOnly
+        ForOrderProcess
     }
 }

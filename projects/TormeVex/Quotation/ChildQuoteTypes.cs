@@ -3,14 +3,13 @@ namespace TormeVex.Quotation
     /// <summary>How a quote came from its parent.</summary>
     public enum ChildQuoteTypes
     {
-        Returns,
-        PC,
-        CreditMemo,
-        OPTION_QUOTE,
-
         Copy,
         Revision,
         Warranty,
-        Child
+        Child,
+        Returns,
+        PC,
+        CreditMemo,
+        OPTION_QUOTE
     }
 }

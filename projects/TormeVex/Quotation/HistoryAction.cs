@@ -3,6 +3,11 @@ namespace TormeVex.Quotation
     /// <summary>The kind of entry written to a quote's history.</summary>
     public enum HistoryAction
     {
+        General,
+        ADD,
+        CHANGE,
+        WorkflowStarted,
+        TaskAdded,
         Copied,
         Deleted,
         Accepted,
@@ -24,12 +29,6 @@ namespace TormeVex.Quotation
         Canceled,
         RestoreQuoteFromArchive,
         MarkedDelayedReleaseItemsReadyForRelease,
-        HistCommentAction,
-
-        General,
-        ADD,
-        CHANGE,
-        WorkflowStarted,
-        TaskAdded
+        HistCommentAction
     }
 }

@@ -3,6 +3,7 @@ namespace TormeVex.Quotation
     /// <summary>The layout of the quote rows a quote is loaded from.</summary>
     public enum QuoteRowSchemaVersions
     {
+        clsLiveBuildVersion,
         FlagTextInQuoteRow,
         FlagTextInHistoryTable,
         eVersionOne,
@@ -18,8 +19,6 @@ namespace TormeVex.Quotation
         VersionOne,
         VersionTwo,
         MaxLineRowSchemaVersion,
-        V2,
-
-        clsLiveBuildVersion
+        V2
     }
 }

@@ -3,6 +3,12 @@ namespace TormeVex.Quotation
     /// <summary>The state of a quote in its life; stored as an int.</summary>
     public enum QuoteStatus
     {
+        Nothing,
+        RetailSale,
+        NotSpecified,
+        Revision,
+        Cancelled,
+        Parked,
         Processing,
         Open,
         Working,
@@ -20,13 +26,6 @@ namespace TormeVex.Quotation
         ReadyForRelease,
         DELETED,
         TEMPLATE,
-        Quote,
-
-        Nothing,
-        RetailSale,
-        NotSpecified,
-        Revision,
-        Cancelled,
-        Parked
+        Quote
     }
 }

@@ -3,9 +3,8 @@ namespace TormeVex.SeparationMode
     /// <summary>The API an ApiMessageQueue row is sent to.</summary>
     public enum APIMessageAPITargetPathType
     {
+        WTSAPI,
         MANUFACTURER_WEBAPI,
-        ERP_WEBAPI,
-
-        WTSAPI
+        ERP_WEBAPI
     }
 }

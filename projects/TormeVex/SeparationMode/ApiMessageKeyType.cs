@@ -3,11 +3,11 @@ namespace TormeVex.SeparationMode
     /// <summary>The kind of record an ApiMessageQueue row's KeyValue names.</summary>
     public enum ApiMessageKeyType
     {
+        Discount,
         ClientContactClient,
         PayTerms,
         ClientTaxCode,
         Discounts2Clients,
-
         DiscountCode,
         Discount2Client,
         Discounts2ClientsShipAddresses,
@@ -31,8 +31,6 @@ namespace TormeVex.SeparationMode
         PaymentTerms,
         ShippingBranch,
         ClientContact,
-        Client,
-
-        Discount
+        Client
     }
 }
