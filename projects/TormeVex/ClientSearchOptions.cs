@@ -6,7 +6,7 @@ namespace TormeVex
     {
         public string BillToSearchString { get; set; }
         public string ExtraField4SearchString { get; set; }
-        public bool UserID { get; set; }
+        public Guid UserID { get; set; }
 
         public string IntegrationIDSearchString { get; set; }
         public string NameSearchString { get; set; }

@@ -5,7 +5,7 @@ namespace TormeVex
     public class PKTestRunSessionInformation
     {
         public DateTime RunDate { get; set; }
-        public bool Username { get; set; }
+        public string Username { get; set; }
         public string Compare2PKVersions { get; set; }
         public int FirstPKVersion { get; set; }
         public int SecondPKVersion { get; set; }

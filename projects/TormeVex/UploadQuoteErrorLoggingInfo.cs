@@ -5,7 +5,7 @@ namespace TormeVex
     public class UploadQuoteErrorLoggingInfo
     {
         public Guid MachineID { get; set; }
-        public bool UserID { get; set; }
+        public Guid UserID { get; set; }
         public int ApplicationVersion { get; set; }
 
         public NameGuidValues QuoteInfo { get; set; }

@@ -6,12 +6,12 @@ namespace ZALDETIA.IDataAccess
     {
         public LockToRecordList LockToRecords { get; set; } = new LockToRecordList();
 
-        public bool UserID { get; set; }
-        public bool UserName { get; set; }
+        public Guid UserID { get; set; }
+        public string UserName { get; set; }
         public DateTime AcquiredDate { get; set; }
-        public Guid ID { get; set; }
+        public int ID { get; set; }
 
-        public int Type { get; set; }
+        public LockTypes Type { get; set; }
         public int RuleListID { get; set; }
 
     }

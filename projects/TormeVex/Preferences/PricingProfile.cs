@@ -1,6 +1,6 @@
 using System;
 using System.Collections.Generic;
-namespace TormeVex
+namespace TormeVex.Preferences
 {
     public class PricingProfile
     {
@@ -14,7 +14,7 @@ namespace TormeVex
 
         public Preferences.clsPreferencesList ProfilePreferenceGroups { get; set; } = new Preferences.clsPreferencesList();
 
-        public List<TormeVex.PricingProfileAssociation> ProfileAssociations { get; set; }
+        public List<PricingProfileAssociation> ProfileAssociations { get; set; }
 
         public int ProfileID { get; set; }
         public string Name { get; set; }

@@ -1,6 +1,6 @@
 using System.Collections.Generic;
 using System;
-namespace TormeVex
+namespace TormeVex.Preferences
 {
     public class PricingProfiles : List<PricingProfile>
     {

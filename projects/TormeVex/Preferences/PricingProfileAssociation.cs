@@ -1,6 +1,6 @@
 using System;
 using System.Collections.Generic;
-namespace TormeVex
+namespace TormeVex.Preferences
 {
     public class PricingProfileAssociation
     {
