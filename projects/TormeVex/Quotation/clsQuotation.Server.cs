@@ -41,22 +41,22 @@ namespace TormeVex.Quotation
             return SpecialOrderQuote || SpecialOrderQuoteSoft || SpecialOrderApproval || SpecialOrderUserRequestedReview || SpecialOrderStatusID != 0;
         }
 
-        public List<TormeVex.QuoteDiscount> QuoteDiscounts { get; set; }
-        public string ConstructionSubType { get; set; }
-        public string ConstructionType { get; set; }
+        public List<TormeVex.QuoteDiscount> QuoteDiscounts { get; set; } = new List<TormeVex.QuoteDiscount>();
+        public int ConstructionSubType { get; set; }
+        public int ConstructionType { get; set; }
         public string DisclaimerPreference { get; set; }
-        public string FreightPctPreference { get; set; }
-        public string FreightTaxablePreference { get; set; }
-        public string LaborAmtPreference { get; set; }
-        public string LaborPctPreference { get; set; }
-        public string LaborTaxablePreference { get; set; }
-        public string MarginAmtPreference { get; set; }
-        public string MarginPctPreference { get; set; }
-        public string FreightAmtPreference { get; set; }
-        public string Tax1Preference { get; set; }
-        public string Tax2Preference { get; set; }
-        public string CPCMarginAmtPreference { get; set; }
-        public string CPCMarginPctPreference { get; set; }
+        public float FreightPctPreference { get; set; }
+        public bool FreightTaxablePreference { get; set; }
+        public float LaborAmtPreference { get; set; }
+        public float LaborPctPreference { get; set; }
+        public bool LaborTaxablePreference { get; set; }
+        public float MarginAmtPreference { get; set; }
+        public float MarginPctPreference { get; set; }
+        public float FreightAmtPreference { get; set; }
+        public double Tax1Preference { get; set; }
+        public double Tax2Preference { get; set; }
+        public double CPCMarginAmtPreference { get; set; }
+        public double CPCMarginPctPreference { get; set; }
         public DateTime? EffectiveDate { get; set; }
         public List<TormeVex.Quotation.clsLineItemMaster> LineItemMasterListToDelete { get; set; }
         public string SpecialOrderAttachmentFileNameMulti { get; set; }

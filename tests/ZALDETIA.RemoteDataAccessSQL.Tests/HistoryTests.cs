@@ -1,0 +1,104 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using TormeVex;
+using TormeVex.Quotation;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+
+namespace ZALDETIA.RemoteDataAccessSQL.Tests
+{
+    /// <summary>
+    /// A saved quote's history entry (276's HistoryXMLCreation): what happened to the quote, and
+    /// which header fields changed from the snapshot taken when it was checked out.
+    /// </summary>
+    public class HistoryTests
+    {
+        /// <summary>The server database's names for the IDs a quote holds.</summary>
+        private class Server : RemoteDataAccessSQL
+        {
+            public readonly Dictionary<Guid, string> Names = new Dictionary<Guid, string>();
+            public override string GetClientName(Guid ClientID) { return Name(ClientID); }
+            public override string GetUserName(Guid UserID) { return Name(UserID); }
+            public override string GetTwoStepCompanyName(Guid companyID) { return Name(companyID); }
+            public override string GetShippingMethodName(Guid shippingMethodID) { return Name(shippingMethodID); }
+            public override string GetShippingZoneName(Guid shippingZoneID) { return Name(shippingZoneID); }
+            public override string GetPromotionName(int PromotionID) { return string.Empty; }
+            public override string GetQuoteNumber(Guid QuoteID) { return Name(QuoteID); }
+
+            private string Name(Guid id)
+            {
+                string name;
+                return Names.TryGetValue(id, out name) ? name : string.Empty;
+            }
+        }
+
+        private readonly Server m_oServer = new Server { GenerateQuoteHistoryDetail = true };
+        private readonly HistoryXMLCreation m_oHistory;
+
+        public HistoryTests()
+        {
+            m_oHistory = new HistoryXMLCreation(m_oServer, new clsApplicationConfiguration());
+        }
+
+        /// <summary>A quote as the server loads it: its text fields read from the row, none null.</summary>
+        private static clsQuotation LoadedQuote()
+        {
+            return new clsQuotation { QuotationID = Guid.NewGuid(), SalesRepCode = "", Lot = "", SpecialOrderApprovalNotes = "" };
+        }
+
+        [Fact]
+        public void CheckedInQuoteRecordsEachChangedHeaderFieldWithItsOldAndNewValue()
+        {
+            Guid acme = Guid.NewGuid(), bolt = Guid.NewGuid();
+            m_oServer.Names[acme] = "Acme Windows";
+            m_oServer.Names[bolt] = "Bolt Doors";
+            clsQuotation quote = LoadedQuote();
+            quote.ClientID = acme;
+            quote.Model = "Lakeside";
+            QuoteHistory checkedOut = m_oHistory.CreateQuoteHistoryXML(quote);
+
+            quote.ClientID = bolt;
+            quote.Model = "Hillside";
+            quote.ExpirationDate = quote.ExpirationDate.AddDays(30);
+            HistoryEntry entry = m_oHistory.GenerateQuoteHistory(quote, m_oHistory.CreateQuoteHistoryXML(quote), checkedOut, null);
+
+            Assert.Equal(HistoryAction.HeaderModified, entry.HistoryAction);
+            var changes = entry.HistoryEntryDetailHeaderList.SelectMany(h => h.Details.Select(d => new { h.GroupName, d.FieldName, d.OldValue, d.NewValue, d.Handling })).ToList();
+            Assert.Equal(3, changes.Count);
+            Assert.Contains(new { GroupName = "Client Information", FieldName = "Client", OldValue = "Acme Windows", NewValue = "Bolt Doors", Handling = HistoryDetailHandling.Standard }, changes);
+            Assert.Contains(new { GroupName = "Quote Information", FieldName = "Model", OldValue = "Lakeside", NewValue = "Hillside", Handling = HistoryDetailHandling.Standard }, changes);
+            Assert.Equal(HistoryDetailHandling.HideDetail, changes.Single(c => c.FieldName == "Expiration Date").Handling);
+
+            // Without detail generation the entry only says what happened.
+            m_oServer.GenerateQuoteHistoryDetail = false;
+            Assert.Null(m_oHistory.GenerateQuoteHistory(quote, m_oHistory.CreateQuoteHistoryXML(quote), checkedOut, null).HistoryEntryDetailHeaderList);
+        }
+
+        [Fact]
+        public void NewQuoteIsCreatedCopiedOrAcceptedAndAnOverrideWins()
+        {
+            clsQuotation quote = LoadedQuote();
+            QuoteHistory history = m_oHistory.CreateQuoteHistoryXML(quote);
+            Assert.Equal(HistoryAction.Created, m_oHistory.GenerateQuoteHistory(quote, history, (QuoteHistory)null, null).HistoryAction);
+
+            quote.SourceQuoteID = Guid.NewGuid();
+            m_oServer.Names[quote.SourceQuoteID] = "Q-1001";
+            HistoryEntry copied = m_oHistory.GenerateQuoteHistory(quote, history, (QuoteHistory)null, null);
+            Assert.Equal(HistoryAction.Copied, copied.HistoryAction);
+            Assert.Contains("Q-1001", copied.Note);
+
+            // A copy of a quote the server never saved names no number.
+            m_oServer.Names.Remove(quote.SourceQuoteID);
+            Assert.DoesNotContain("Q-1001", m_oHistory.GenerateQuoteHistory(quote, history, (QuoteHistory)null, null).Note);
+
+            // An alternate quote is new, not a copy.
+            quote.IsAlternateQuote = true;
+            Assert.Equal(HistoryAction.Created, m_oHistory.GenerateQuoteHistory(quote, history, (QuoteHistory)null, null).HistoryAction);
+
+            quote.Status = QuoteStatus.Accepted;
+            Assert.Equal(HistoryAction.Accepted, m_oHistory.GenerateQuoteHistory(quote, history, history, null).HistoryAction);
+            Assert.Equal(HistoryAction.Canceled, m_oHistory.GenerateQuoteHistory(quote, history, history, HistoryAction.Canceled).HistoryAction);
+        }
+    }
+}
