@@ -15,14 +15,8 @@ using TormeVex.Quotation;
 using System.Net.Http;
 using System.Data.Common;
 using System.Text;
-using LogUtility;
-using ZALDETIA.ApplicationConfiguration.Integration;
-using MindFusion.Common;
-using MindFusion.Common.Collections;
 using TormeVex.Security;
-using TormeVex.SchedulingInfo;
 using System.Windows;
-using TormeVex.BusinessObjects;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {
@@ -554,7 +548,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             UpdateUsersLastServerUpdate(pplusConn, false, null);
         }
 
-        private void UpdateUsersLastServerUpdate(SqlConnection conn, bool externalOnly, SqlTransaction trans)
+        private void UpdateUsersLastServerUpdate(SqlConnection conn, bool externalOnly, SqlTransaction trans = null)
         {
             DiscountCodeDataAccess.UpdateUsersLastServerUpdate(conn, externalOnly, trans);
         }

@@ -5,16 +5,16 @@ using TormeVex.ProductGroups;
 namespace TormeVex.CentralizedProductFiltering
 {
     /// <summary>The centralized product filter rules of one brand.</summary>
-    public class CentralizedProductFilterRuleSet
+    public class CentralizedProductFilterRuleSet : List<CentralizedProductFilterRule>
     {
 
         public LinkedObjectsForProductGroupsFlags UsedFilterTypes { get; set; }
 
-        public int Count { get { return FilterRulesHash.Count; } }
-
         public Dictionary<string, FilteringTypes> FilterRulesHash { get; } = new Dictionary<string, FilteringTypes>();
 
         public int VersionNumber { get; set; }
+
+        public int BrandId { get; set; }
 
         /// <summary>The rules by product group key, built from the rules added.</summary>
         public void BuildFilterRulesHashTable()
@@ -38,6 +38,11 @@ namespace TormeVex.CentralizedProductFiltering
                 text.Append(rule.Key).Append('=').Append((int)rule.Value).Append('\n');
             }
             return text.ToString();
+        }
+
+        public void LoadSerialization(System.Xml.XmlElement element)
+        {
+            ModelData.FromXml(this, element.OuterXml);
         }
 
         public void LoadSerialization(string text)

@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System;
 using System.Globalization;
 using System.Xml;
@@ -10,8 +11,14 @@ namespace TormeVex.NameValue
     /// whether it shows, whether it is custom or overridden, and the group it belongs to.
     /// </summary>
     [Serializable]
-    public class clsNameValueVisible : AWTSBinarySerialization, ICloneable
+    public partial class clsNameValueVisible : AWTSBinarySerialization, ICloneable
     {
+        public clsNameValueVisible(string name, string value)
+        {
+            Name = name;
+            Value = value;
+        }
+
         private const short m_iBinarySerializeVersion = 1;
 
         public clsNameValueVisible() : this(string.Empty, "0", true, false, false) { }

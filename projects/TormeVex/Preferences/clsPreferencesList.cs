@@ -3,8 +3,8 @@ using System.Collections.Generic;
 
 namespace TormeVex.Preferences
 {
-    /// <summary>A user's or brand's preferences.</summary>
-    public class clsPreferencesList : List<clsPreferences>
+    /// <summary>A list of configurator preferences, as a quote or a contact holds them.</summary>
+    public partial class clsPreferencesList : System.Collections.Generic.List<clsPreferences>
     {
         /// <summary>The preferences under the header, without regard to case.</summary>
         public clsPreferencesList GetByHeaderName(string headerName)

@@ -5,5 +5,7 @@ namespace TormeVex.Quotation
     {
         Active,
         Canceled,
+        Line,
+        None
     }
 }

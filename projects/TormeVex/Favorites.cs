@@ -1,0 +1,12 @@
+using System;
+using System.Collections.Generic;
+namespace TormeVex
+{
+    public class Favorites : List<Favorite>
+    {
+
+
+        public int Count { get; set; }
+
+    }
+}

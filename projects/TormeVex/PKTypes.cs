@@ -1,0 +1,12 @@
+namespace TormeVex
+{
+    public enum PKTypes
+    {
+        ProdLine,
+        PublicTest,
+        Internal,
+        InternalTest,
+        Customer,
+
+    }
+}
