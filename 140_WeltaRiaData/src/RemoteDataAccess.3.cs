@@ -6,6 +6,7 @@ namespace WeltaRia.Data
     using TormeVex.NameValue;
     using TormeVex.Preferences;
     using WeltaRia;
+    using TranslationTables = WeltaRia.TranslationTables;
     using WeltaRia.Data.Cache;
     using ZALDETIA.User;
     using System;

@@ -1,11 +1,9 @@
-using System;
-using System.Collections.Generic;
 namespace TormeVex
 {
-    public class TranslationTables
+    /// <summary>The central database's tables whose text is translated (by name, as the translation rows name them).</summary>
+    public enum TranslationTables
     {
-        public static string Stocks { get; set; }
-        public static string Features { get; set; }
-
+        Stocks,
+        Features
     }
 }
