@@ -7,45 +7,16 @@ using System.Data.SqlClient;
 using System.Runtime.Caching;
 using ZALDETIA.ApplicationConfiguration;
 using TormeVex;
-using TormeVex.AA;
-using TormeVex.AdvancedReporting;
-using TormeVex.AdvancedReporting.Details.Configuration;
-using TormeVex.Admin;
-using TormeVex.Backend;
-using TormeVex.Category;
-using TormeVex.CodTable;
-using TormeVex.CreditCard;
-using TormeVex.CRMIntegration;
-using TormeVex.CRMIntegration.HubSpot;
-using TormeVex.Document;
-using TormeVex.Dropship;
 using TormeVex.Email;
-using TormeVex.Estimating;
-using TormeVex.Image;
-using TormeVex.Integration;
-using TormeVex.JobCost;
-using TormeVex.Notification;
-using TormeVex.Orders;
-using TormeVex.Pricing;
-using TormeVex.Product;
-using TormeVex.Profitability;
-using TormeVex.PurchasedProduct;
 using TormeVex.Quotation;
 using TormeVex.Scheduling;
 using TormeVex.Security;
-using TormeVex.Settings;
-using TormeVex.ShellProduct;
-using TormeVex.ShipDateExclusions;
-using TormeVex.ShippingCwt;
-using TormeVex.StockUnit;
-using TormeVex.Web;
-using ZALDETIA.Configuration.DataAccess.Base;
 using ZALDETIA.IDataAccess;
 using Newtonsoft.Json;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {
-	public class RemoteDataAccessSQL : ARemoteDataAccessSQL
+	public partial class RemoteDataAccessSQL : ARemoteDataAccessSQL
 	{
 		/// <summary>
 		/// Fills oQD from the LoadQuoteV2 row for oQD.QuotationID, then loads its related
@@ -68,7 +39,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				sqlConnection.Open();
 				using (SqlCommand sqlCommand = new SqlCommand("LoadQuoteV2", sqlConnection))
 				{
-					sqlCommand.CommandTimeout = this.CommandTimeOut;
+					sqlCommand.CommandTimeout = CommandTimeOut;
 					sqlCommand.CommandType = CommandType.StoredProcedure;
 					SqlParameter value = new SqlParameter("@QuoteID", oQD.QuotationID);
 					sqlCommand.Parameters.Add(value);
@@ -611,7 +582,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 								}
 								arrayList.Add(item);
 							}
-							oQD.ExtraFields = arrayList;
+							oQD.ExtraFields = (string[])arrayList.ToArray(typeof(string));
 							object obj94 = sqlDataReader["QuoteLocation"];
 							if (obj94 != DBNull.Value)
 							{

@@ -20,7 +20,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
     /// <summary>
     /// Provides remote (via web services) data access methods when ODBC is the underlying data store format.
     /// </summary>
-    public class RemoteDataAccessSQL : ZALDETIA.IDataAccess.ARemoteDataAccessSQL
+    public partial class RemoteDataAccessSQL : ZALDETIA.IDataAccess.ARemoteDataAccessSQL
     {
         #region FillLineItemObject
         /// <summary>
@@ -634,7 +634,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 p++;
                 obj = myReader[p - 1];
                 EFColl.Add(obj != System.DBNull.Value ? obj.ToString() : string.Empty);
-                oLI.ExtraFields = EFColl;
+                oLI.ExtraFields = (string[])EFColl.ToArray(typeof(string));
 
                 p++;
                 obj = myReader[p - 1];

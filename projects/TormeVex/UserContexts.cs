@@ -4,6 +4,7 @@ namespace TormeVex
     /// contexts takes the positive ones).</summary>
     public enum UserContexts
     {
-        Dealer = 1
+        Dealer = 1,
+        Order
     }
 }

@@ -8,6 +8,10 @@ namespace ZALDETIA.ApplicationConfiguration
     {
         Profile = 1,
         Quote = 2,
-        Line = 3
+        Line = 3,
+        All,
+        Service,
+        Component,
+        Problem
     }
 }

@@ -6,6 +6,10 @@ namespace TormeVex.Quotation
         Copy,
         Revision,
         Warranty,
-        Child
+        Child,
+        Returns,
+        PC,
+        CreditMemo,
+        OPTION_QUOTE
     }
 }

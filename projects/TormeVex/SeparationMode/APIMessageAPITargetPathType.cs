@@ -3,6 +3,8 @@ namespace TormeVex.SeparationMode
     /// <summary>The API an ApiMessageQueue row is sent to.</summary>
     public enum APIMessageAPITargetPathType
     {
-        WTSAPI
+        WTSAPI,
+        MANUFACTURER_WEBAPI,
+        ERP_WEBAPI
     }
 }

@@ -1,0 +1,12 @@
+using System;
+using System.Collections.Generic;
+namespace TormeVex
+{
+    public class NameGuidValue
+    {
+        public Guid ID { get; set; }
+        public string Name { get; set; }
+        public string Value { get; set; }
+
+    }
+}

@@ -1,0 +1,11 @@
+namespace TormeVex.PKConformanceRules
+{
+    public enum AvailableRuleContexts
+    {
+        PKTest,
+        PKDatabaseRules,
+        PKTestRules,
+        UnitTestRules,
+
+    }
+}

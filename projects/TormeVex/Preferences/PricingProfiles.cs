@@ -1,0 +1,10 @@
+using System.Collections.Generic;
+using System;
+namespace TormeVex.Preferences
+{
+    public class PricingProfiles : List<PricingProfile>
+    {
+
+
+    }
+}

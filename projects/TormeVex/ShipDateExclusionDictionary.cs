@@ -1,0 +1,12 @@
+using System;
+using System.Collections.Generic;
+namespace TormeVex
+{
+    public class ShipDateExclusionDictionary : Dictionary<DateTime, ShipDateExclusionMessageList>
+    {
+
+
+        public List<TormeVex.ShipDateExclusionMessageList> Values { get; set; }
+
+    }
+}

@@ -1,0 +1,10 @@
+namespace TormeVex
+{
+    public enum StatusTypes
+    {
+        Active,
+        Inactive,
+        InActive,
+
+    }
+}

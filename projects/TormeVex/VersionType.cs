@@ -1,0 +1,10 @@
+namespace TormeVex
+{
+    public enum VersionType
+    {
+        PK,
+        PKVersion,
+        Catalog,
+
+    }
+}
