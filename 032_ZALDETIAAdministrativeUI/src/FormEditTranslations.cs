@@ -8,6 +8,7 @@ using System.Windows.Forms;
 using TormeVex;
 using ZALDETIA.ApplicationObject;
 using WeltaRia;
+using TranslationTables = WeltaRia.TranslationTables;
 
 namespace ZALDETIA.AdministrativeUI
 {

@@ -307,7 +307,7 @@ namespace ZALDETIA.AdministrativeUI
                 return;
             }
 
-            ClientShippingCalendarAssociationList lCSCAList = m_RDA.LoadShippingCalendarAssociationByClientShipAddress(m_gClientShipID);
+            List<ClientShippingCalendarAssociation> lCSCAList = m_RDA.LoadShippingCalendarAssociationByClientShipAddress(m_gClientShipID);
             // Read by tsbDeleteRow_Click to decide whether an emptied grid still has something to
             // save.
             m_bBeganWithZeroAssociations = (lCSCAList.Count == 0);

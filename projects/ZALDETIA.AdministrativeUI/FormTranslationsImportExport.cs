@@ -6,6 +6,7 @@ using System.Globalization;
 using System.Windows.Forms;
 using TormeVex;
 using WeltaRia;
+using TranslationTables = WeltaRia.TranslationTables;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.AdministrativeUI.AdministrativeUIresources;
 
