@@ -24,15 +24,6 @@ namespace ZALDETIA.Autoloader.Tests
                 Directory.Delete(m_sData, true);
         }
 
-        private static int FreePort()
-        {
-            TcpListener l = new TcpListener(IPAddress.Loopback, 0);
-            l.Start();
-            int port = ((IPEndPoint)l.LocalEndpoint).Port;
-            l.Stop();
-            return port;
-        }
-
         private void WriteConfig(int port, string settings = "")
         {
             File.WriteAllText(Path.Combine(m_sRoot, "autoloader.config"),
@@ -70,7 +61,7 @@ namespace ZALDETIA.Autoloader.Tests
         /// <summary>Runs the Autoloader of the folder as BaseCamp's service starts it, with the web services up.</summary>
         private int[] Run(string password, string serverContent, bool zipped, int runs)
         {
-            int port = FreePort();
+            int port = SoapService.FreePort();
             Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
             WriteConfig(port, " GlobalCacheLocation=\"" + Path.Combine(m_sRoot, "cache") + "\"");
             foreach (string file in new[] { "BlankBraberen.sdf", "DBSchemaUpdater.xml" })

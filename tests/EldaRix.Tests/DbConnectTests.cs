@@ -19,15 +19,6 @@ namespace EldaRix.Tests
 		private static readonly object m_pHostLock = new object();
 		private static string m_sUrl;
 
-		private static int FreePort()
-		{
-			TcpListener l = new TcpListener(IPAddress.Loopback, 0);
-			l.Start();
-			int port = ((IPEndPoint)l.LocalEndpoint).Port;
-			l.Stop();
-			return port;
-		}
-
 		/// <summary>Hosts DbConnect as web.config registers it, on a tcp channel at 127.0.0.1.</summary>
 		private static DbConnect Remote()
 		{
@@ -36,7 +27,7 @@ namespace EldaRix.Tests
 				if (m_sUrl == null)
 				{
 					RemotingConfiguration.Configure(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "web.config"), false);
-					int port = FreePort();
+					int port = SoapService.FreePort();
 					IDictionary props = new Hashtable();
 					props["port"] = port;
 					props["bindTo"] = "127.0.0.1";
@@ -86,7 +77,7 @@ namespace EldaRix.Tests
 		public void UpdateCommonScriptZip_SkipsAnUnchangedScriptAndFailsOtherwise()
 		{
 			DbConnect db = Remote();
-			string conn = Connection(FreePort());
+			string conn = Connection(SoapService.FreePort());
 			ZipManager zip = new ZipManager();
 			int len = 0;
 
@@ -103,7 +94,7 @@ namespace EldaRix.Tests
 		public void ReadsFallBackToTheirDefaultsWhenTheServerFails()
 		{
 			DbConnect db = Remote();
-			string conn = Connection(FreePort());
+			string conn = Connection(SoapService.FreePort());
 			int size = -5;
 
 			Assert.Equal(0, db.GetCommonScriptLen(conn, "u"));

@@ -25,19 +25,10 @@ namespace MultiSite.Tests
             return path;
         }
 
-        private static int FreeLoopbackPort()
-        {
-            var listener = new TcpListener(IPAddress.Loopback, 0);
-            listener.Start();
-            var port = ((IPEndPoint)listener.LocalEndpoint).Port;
-            listener.Stop();
-            return port;
-        }
-
         [Fact]
         public void Remoting_ClientAndServer_ExchangeAndRelayMessages_OverLoopback()
         {
-            var port = FreeLoopbackPort();
+            var port = SoapService.FreePort();
             var server = new RemotingServer(Install("server", "RemotingServer.config",
                 "<config><a port=\"" + port + "\"/><a bindto=\"127.0.0.1\"/></config>"));
             var atServer = new List<CommArgs>();
@@ -75,7 +66,7 @@ namespace MultiSite.Tests
         [Fact]
         public void Remoting_SendingWhileTheServerIsDown_ReturnsFalse_AndLogsTheError()
         {
-            var port = FreeLoopbackPort();
+            var port = SoapService.FreePort();
             var install = Install("client", "RemotingClient.config",
                 "<config><a server=\"127.0.0.1\"/><a serverport=\"" + port + "\"/><a clientid=\"site1\"/><a bindto=\"127.0.0.1\"/></config>");
             var client = new RemotingClient(install);

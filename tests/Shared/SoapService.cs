@@ -12,13 +12,20 @@ using System.Threading;
 /// </summary>
 static class SoapService
 {
-    /// <summary>Starts the service on a free port of this machine and returns that port.</summary>
-    public static int Start(List<string> requests, string responseBody, out HttpListener listener)
+    /// <summary>A port of this machine that nothing listens on.</summary>
+    public static int FreePort()
     {
         TcpListener free = new TcpListener(IPAddress.Loopback, 0);
         free.Start();
         int port = ((IPEndPoint)free.LocalEndpoint).Port;
         free.Stop();
+        return port;
+    }
+
+    /// <summary>Starts the service on a free port of this machine and returns that port.</summary>
+    public static int Start(List<string> requests, string responseBody, out HttpListener listener)
+    {
+        int port = FreePort();
         HttpListener server = new HttpListener();
         server.Prefixes.Add("http://127.0.0.1:" + port + "/");
         server.Start();

@@ -16,10 +16,7 @@ namespace ZALDETIA.FENMEROConnectivityTests.Tests.UnitTests
 	{
 		static ConnectivityChecksTests()
 		{
-			TcpListener listener = new TcpListener(IPAddress.Loopback, 0);
-			listener.Start();
-			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-			listener.Stop();
+			int port = SoapService.FreePort();
 			// TryGetAppConfigSetting reads clsApplicationConfiguration of the ApplicationConfiguration.dll
 			// beside it, whose plain BraberenIP.config points the services at this machine.
 			File.WriteAllText(Path.Combine(Path.GetDirectoryName(typeof(FENMEROConnectivityTests).Assembly.Location), "BraberenIP.config"),
