@@ -217,7 +217,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 
     End Sub
 
-    Public Sub CopyFromExisting(SourceObject As AAdvacnedDrawingParametric)
+    Public Overridable Sub CopyFromExisting(SourceObject As AAdvacnedDrawingParametric)
         SimpleCopyFromExisting(SourceObject)
 
         ID = SourceObject.ID

@@ -5,7 +5,7 @@ Imports System.Xml.XPath
 Imports System.ComponentModel
 Imports System.ComponentModel.Design.ObjectSelectorEditor
 Imports System.Drawing.Design
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 #End Region
 Partial Public MustInherit Class AAdvacnedDrawingParametric

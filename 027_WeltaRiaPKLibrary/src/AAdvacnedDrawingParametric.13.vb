@@ -1,5 +1,5 @@
 Imports WeltaRia.PKLibrary.ClassLibraryFunctions
-Imports WeltaRia.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Partial Public MustInherit Class AAdvacnedDrawingParametric
     Inherits WeltaRia.ASerializableADP
     Implements IAdvancedDrawingParametric, System.ComponentModel.INotifyPropertyChanged

@@ -3,7 +3,7 @@ Imports ZALDETIA.Foundation
 Imports ZALDETIA.Foundation.PK
 Imports ZALDETIA.Interface
 Imports ZALDETIA.IO.SieveBinary
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public MustInherit Class AAdvacnedDrawingParametric
     Inherits ASerializableADP

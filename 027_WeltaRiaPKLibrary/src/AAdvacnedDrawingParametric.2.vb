@@ -1,5 +1,4 @@
-Imports WeltaRia.SharedLibrary
-
+Imports WeltaRia.PKLibrary.SharedLibrary
 ''' <summary>
 ''' Provides basic parametric definition for windows.  This should be inherited by a specific
 ''' type of window based on how the parametric is to be defined

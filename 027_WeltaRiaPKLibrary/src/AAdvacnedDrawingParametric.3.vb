@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public MustInherit Class AAdvacnedDrawingParametric
     Inherits WeltaRia.ASerializableADP

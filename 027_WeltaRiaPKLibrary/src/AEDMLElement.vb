@@ -224,7 +224,7 @@ Public MustInherit Class AEDMLElement
     ''' The base moves this element; with the reduced script each child is moved by the same
     ''' reference/destination pair.
     ''' </summary>
-    Public Overrides Sub Translate(ByVal ReferencePoint As CommonLibrary.PointD, ByVal DestinationPoint As CommonLibrary.PointD)
+    Public Overrides Sub Translate(ByVal ReferencePoint As PointD, ByVal DestinationPoint As PointD)
         MyBase.Translate(ReferencePoint, DestinationPoint)
 
         'default implementation: if reduced model is set,

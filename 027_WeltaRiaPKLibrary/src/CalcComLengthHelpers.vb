@@ -2,7 +2,7 @@ Partial Class SharedLibrary
     Inherits VSAPKLibrary
 
     Partial Public Class CalcComLengthHelpers
-        Inherits RENVITECCommon
+        Inherits VSACommon
 
         ' Accepts a single SegmentList, and Returns a new SegmentList with the offset LineSegments Filleted together
         Public Shared Function OffsetSegments(ByVal SegList As SegmentList, ByVal OffsetDist As Single) As SegmentList

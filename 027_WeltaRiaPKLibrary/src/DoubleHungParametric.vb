@@ -137,7 +137,7 @@ Public Class DoubleHungParametric : Inherits AHungParametric
 
     End Sub
 
-    Protected Overrides Sub EUEFManagerRecalculate(ByVal RecalculationSource As AAdvacnedDrawingParametric, ByVal LastRecalculationSource As AAdvacnedDrawingParametric, ByVal RecalculationDirection As AAdvacnedDrawingParametric.RecalculationDirections)
+    Protected Overrides Sub EUEFManagerRecalculate(ByVal RecalculationSource As AAdvacnedDrawingParametric, ByVal LastRecalculationSource As AAdvacnedDrawingParametric, ByVal RecalculationDirection As RecalculationDirections)
         MyBase.EUEFManagerRecalculate(RecalculationSource, LastRecalculationSource, RecalculationDirection)
 
         ' One adorner per sash is kept under the "Operation" key and reused on every

@@ -5,7 +5,7 @@ Partial Public Class SharedLibrary
     Inherits VSAPKLibrary
     ''' <exclude/>
     Partial Public Class DrawingHelpers
-        Inherits RENVITECCommon
+        Inherits VSACommon
 
 #Region "Drawing Helper Region Enumerations"
         ''' <summary>

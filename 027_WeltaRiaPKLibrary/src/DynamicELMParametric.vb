@@ -226,7 +226,7 @@ Public Class DynamicELMParametric
     End Sub
 
 #End Region
-    Public Overrides Sub Translate(ByVal ReferencePoint As SharedLibrary.PointD, ByVal DestinationPoint As SharedLibrary.PointD)
+    Public Overrides Sub Translate(ByVal ReferencePoint As PointD, ByVal DestinationPoint As PointD)
         ' Equal points mean no move, so the components and bounds are left untouched.
         If SharedLibrary.MathHelpers.PointsAreEqual(ReferencePoint, DestinationPoint) Then Return
         StartELM.Translate(ReferencePoint, DestinationPoint)
@@ -368,7 +368,7 @@ Public Class DynamicELMParametric
 
     End Function
 
-    Public Overrides Function GetAllConnectionPoints() As System.Collections.Generic.List(Of System.Collections.Generic.KeyValuePair(Of String, SharedLibrary.PointD))
+    Public Overrides Function GetAllConnectionPoints() As System.Collections.Generic.List(Of System.Collections.Generic.KeyValuePair(Of String, PointD))
         ' Start connectors come first, then end connectors. Duplicate keys are both kept.
         Dim oList As New List(Of KeyValuePair(Of String, PointD))
 
@@ -386,7 +386,7 @@ Public Class DynamicELMParametric
     ''' <summary>
     ''' A new list is built on every call, so callers may change it freely.
     ''' </summary>
-    Public Overrides Function GetAllUnusedConnectionPoints() As System.Collections.Generic.List(Of System.Collections.Generic.KeyValuePair(Of String, SharedLibrary.PointD))
+    Public Overrides Function GetAllUnusedConnectionPoints() As System.Collections.Generic.List(Of System.Collections.Generic.KeyValuePair(Of String, PointD))
         Dim oList As New List(Of KeyValuePair(Of String, PointD))
 
         oList.AddRange(GetAllConnectionPoints())

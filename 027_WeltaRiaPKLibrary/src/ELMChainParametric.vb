@@ -1,6 +1,6 @@
 Imports System.Collections.ObjectModel
 Imports System.Drawing
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 ''' <summary>
 ''' Chain of elements joined end to end at matching connection points. Length, components, layers

@@ -1,7 +1,5 @@
 Imports WeltaRia
-Imports WeltaRia.SharedLibrary
-
-
+Imports WeltaRia.PKLibrary.SharedLibrary
 ''' <summary>
 ''' Holds the sizes of one garden window set: two flankers, NumberWide - 2 center units and a
 ''' top row of transoms. A setter that recalculates derives the other sizes from its own value

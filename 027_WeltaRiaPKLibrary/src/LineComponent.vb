@@ -362,7 +362,7 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
         End If
     End Function
 
-    Public Function GetFacing() As FacingTypes
+    Public Function GetFacing() As FacingTypes Implements IComponent.GetFacing
         ' Sloped means both differences are at least 0.001, so SlopeValue is non-zero here and
         ' one of the two branches returns. Vertical and horizontal lines give Package12.
         If GetLineOrientation() = LineComponentOrientations.Sloped Then
@@ -584,7 +584,7 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
     ''' from the line direction. It runs Magnitude to the opposite side. It has default colour
     ''' and location.
     ''' </summary>
-    Public Function GetPerpendicularNormalComponent(ByVal Magnitude As Double, ByVal Offset As Double) As LineComponent
+    Public Function GetPerpendicularNormalComponent(ByVal Magnitude As Double, ByVal Offset As Double) As LineComponent Implements IComponent.GetPerpendicularNormalComponent
         Dim V1 = GetVector()
         Dim V2 = New VectorComponent()
         Dim V3 = New VectorComponent()
@@ -600,7 +600,7 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
     ''' point a dot in every locale, and F3 gives three decimals. The trailing space lets path
     ''' strings be joined one after another.
     ''' </summary>
-    Public Function GetXAMLPathString() As String
+    Public Function GetXAMLPathString() As String Implements IComponent.GetXAMLPathString
         Return "M " & Me.StartX.ToString("F3", System.Globalization.CultureInfo.InvariantCulture) & "," &
                       (Me.StartY * -1).ToString("F3", System.Globalization.CultureInfo.InvariantCulture) & " L " &
                       Me.EndX.ToString("F3", System.Globalization.CultureInfo.InvariantCulture) & "," &
@@ -612,7 +612,7 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
     ''' lines: 0 is the entity type, 100 a subclass marker, 8 the layer and 62 the colour index.
     ''' Unlike the XAML path, Y is written unchanged.
     ''' </summary>
-    Public Function GetDXFPathString(ByVal LayerName As String) As String
+    Public Function GetDXFPathString(ByVal LayerName As String) As String Implements IComponent.GetDXFPathString
         Dim ACI As String = MyUtility.Color2ACI(Me.Color)
         Dim PathString As String = "  0" & Chr(13) & Chr(10) & "LINE" & Chr(13) & Chr(10) &
                                    "100" & Chr(13) & Chr(10) & "AcDbEntity" & Chr(13) & Chr(10) &

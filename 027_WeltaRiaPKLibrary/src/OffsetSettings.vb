@@ -1,6 +1,5 @@
 Imports System.ComponentModel
-Imports WeltaRia.SharedLibrary
-
+Imports WeltaRia.PKLibrary.SharedLibrary
 ''' <summary>
 ''' Contains all of the settings used by the offset segment tool.
 ''' </summary>

@@ -4,7 +4,7 @@ Imports WeltaRia.ASerializableADP
 Imports WeltaRia.PKLibrary.LineComponent
 Imports ZALDETIA.Controls.RenderControl.Primes
 Imports TormeVex
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports System.Xml
 
 ''' <summary>
@@ -425,7 +425,7 @@ Public Class RadiusComponent
     ''' top and bottom half arcs, the end that lies nearer its axis angle decides. Arcs covering
     ''' four quadrants are decided by which half the raw StartAngle lies in.
     ''' </summary>
-    Public Function GetFacing() As FacingTypes
+    Public Function GetFacing() As FacingTypes Implements IComponent.GetFacing
         Select Case GetRadiusLineOrientation()
             Case RadiusComponentOrientations.TopRightQuadrantSegment
                 Return FacingTypes.Inner
@@ -543,7 +543,7 @@ Public Class RadiusComponent
     ''' plus the old sweep, so the sweep's size and sign survive the rotation. The points pass
     ''' through PointF, which holds single precision, and PrimeHelper.Rotate takes degrees.
     ''' </summary>
-    Public Sub Rotate(ByVal PivotPoint As PointD, ByVal Radians As Double)
+    Public Sub Rotate(ByVal PivotPoint As PointD, ByVal Radians As Double) Implements IComponent.Rotate
         Dim revStartPoint As New PointD(StartPoint.X, StartPoint.Y)
         Dim revEndPoint As New PointD(EndPoint.X, EndPoint.Y)
         Dim revBrabeRen As New PointD(BrabeRen.X, BrabeRen.Y)
@@ -574,7 +574,7 @@ Public Class RadiusComponent
     ''' Moves only the center by the vector from ReferencePoint to DestinationPoint. The radius and
     ''' angles are unchanged.
     ''' </summary>
-    Public Sub Translate(ByVal ReferencePoint As PointD, ByVal DestinationPoint As PointD)
+    Public Sub Translate(ByVal ReferencePoint As PointD, ByVal DestinationPoint As PointD) Implements IComponent.Translate
         Dim Vector As New VectorComponent
         Vector.GenerateFromStartPointEndPoint(ReferencePoint, DestinationPoint)
         Me.BrabeRen = Vector.GetDestinationPoint(Me.BrabeRen)
@@ -586,7 +586,7 @@ Public Class RadiusComponent
     ''' then mirrored across ReferencePoint.Y, and the old sweep is subtracted to reverse the
     ''' direction.
     ''' </summary>
-    Public Sub FlipVertically(ByVal ReferencePoint As PointD)
+    Public Sub FlipVertically(ByVal ReferencePoint As PointD) Implements IComponent.FlipVertically
         Dim tempSweep As Double = Me.SweepAngle
         ' Example: center y 10 and start y 13 give start y 7, which mirrors the start about the
         ' center's horizontal line.
@@ -596,7 +596,7 @@ Public Class RadiusComponent
         Me.EndAngle = Me.StartAngle - tempSweep
     End Sub
 
-    Public Sub FlipHorizontally(ByVal ReferencePoint As PointD)
+    Public Sub FlipHorizontally(ByVal ReferencePoint As PointD) Implements IComponent.FlipHorizontally
         Dim tempSweep As Double = Me.SweepAngle
         Me.StartPoint = New PointD(Me.StartPoint.X + ((Me.BrabeRen.X - Me.StartPoint.X) * 2), Me.StartPoint.Y)
         Me.BrabeRen = New PointD(Me.BrabeRen.X + ((ReferencePoint.X - Me.BrabeRen.X) * 2), Me.BrabeRen.Y)
@@ -876,7 +876,7 @@ Public Class RadiusComponent
         End Set
     End Property
 
-    Public Property Color() As Color Implements IComponent.Color
+    Public Property Color() As Color
         Get
             Return oColor
         End Get
@@ -899,7 +899,7 @@ Public Class RadiusComponent
     ''' Swaps start and end in both branches, so the sweep is negated over the same two points.
     ''' Example: start 1 and end 2 give start 2, end 1, sweep −1.
     ''' </summary>
-    Public Function GenerateReverseLine() As RadiusComponent Implements IComponent.GenerateReverseLine
+    Public Function GenerateReverseLine() As RadiusComponent
         Dim NewRadiusComp As New RadiusComponent(Me)
         If Me.EndAngle < Me.StartAngle Then
             NewRadiusComp.StartAngle = Me.EndAngle
@@ -917,7 +917,7 @@ Public Class RadiusComponent
     ''' the old start. Example: 0 to π/2 becomes π/2 to 2π, a sweep of 3π/2. A zero sweep becomes a
     ''' full 2π.
     ''' </summary>
-    Public Function GenerateInverseLine() As RadiusComponent Implements IComponent.GenerateInverseLine
+    Public Function GenerateInverseLine() As RadiusComponent
         Dim NewRadiusComp As New RadiusComponent(Me)
         Dim tNewSweep As Double
         If NewRadiusComp.SweepAngle < 0 Then
@@ -1309,7 +1309,7 @@ Public Class RadiusComponent
     ''' precision. The radius is the center-to-midpoint distance after the mapping. Only the start
     ''' direction is re-read; the end angle is rebuilt from the original sweep.
     ''' </summary>
-    Public Function GetTransformedComponent(ByVal ConversionMatrix As Matrix, ByVal FlipMatrix As Boolean) As IComponent
+    Public Function GetTransformedComponent(ByVal ConversionMatrix As Matrix, ByVal FlipMatrix As Boolean) As IComponent Implements IComponent.GetTransformedComponent
         Dim NewComponent As New RadiusComponent(Me)
         Dim PointArray() As PointF = {New PointF(BrabeRen.X, BrabeRen.Y), New PointF(StartPoint.X, StartPoint.Y),
                                       New PointF(EndPoint.X, EndPoint.Y), New PointF(MidPoint.X, MidPoint.Y)}
@@ -1412,7 +1412,7 @@ Public Class RadiusComponent
     ''' With a positive sweep the normal points from the midpoint toward the center; with a negative
     ''' sweep it points away from it.
     ''' </summary>
-    Public Function GetPerpendicularNormalComponent(ByVal Magnitude As Double, ByVal Offset As Double) As LineComponent
+    Public Function GetPerpendicularNormalComponent(ByVal Magnitude As Double, ByVal Offset As Double) As LineComponent Implements IComponent.GetPerpendicularNormalComponent
         If Me.SweepAngle > 0 Then
             Dim VectorComp As New VectorComponent
             VectorComp.GenerateFromMagnitudeAndDirection(Magnitude, Me.MidAngle + Math.PI)
@@ -1427,7 +1427,7 @@ Public Class RadiusComponent
     ''' SVG-style arc command for XAML. Y is negated because the model's Y grows upward. Numbers use
     ''' three decimals in the invariant culture.
     ''' </summary>
-    Public Function GetXAMLPathString() As String
+    Public Function GetXAMLPathString() As String Implements IComponent.GetXAMLPathString
         Dim PathString As String = ""
         ' The large-arc flag is set when the sweep modulo a full turn is at least π. Example: 3π/2
         ' gives flag 1.
@@ -1468,7 +1468,7 @@ Public Class RadiusComponent
     ''' DXF ARC entity. Group 0 is the type, 8 the layer, 62 the color from MyUtility.Color2ACI, 10
     ''' and 20 the center, 40 the radius, and 50 and 51 the start and end angles in degrees.
     ''' </summary>
-    Public Function GetDXFPathString(ByVal LayerName As String) As String
+    Public Function GetDXFPathString(ByVal LayerName As String) As String Implements IComponent.GetDXFPathString
         Dim TempColor As String = MyUtility.Color2ACI(Color)
         Dim PathString As String = "  0" & vbNewLine & "ARC" & vbNewLine & "  8" & vbNewLine & LayerName & vbNewLine & " 62" & vbNewLine & TempColor & vbNewLine
         PathString &= " 10" & vbNewLine & BrabeRen.X.ToString(Globalization.CultureInfo.InvariantCulture) & vbNewLine & " 20" & vbNewLine & BrabeRen.Y.ToString(Globalization.CultureInfo.InvariantCulture)
@@ -1545,7 +1545,7 @@ Public Class RadiusComponent
     ''' pick which turn the new angle lands on, so it stays on the same side of the end and the
     ''' sweep keeps its sign.
     ''' </summary>
-    Public Function UpdateStartPoint(ByVal NewPoint As PointD) As Boolean
+    Public Function UpdateStartPoint(ByVal NewPoint As PointD) As Boolean Implements IComponent.UpdateStartPoint
         Dim HoleSweep As Double = Me.SweepAngle
         Dim HoleVector As New VectorComponent
         HoleVector.GenerateFromStartPointEndPoint(Me.BrabeRen, NewPoint)
@@ -1608,7 +1608,7 @@ Public Class RadiusComponent
     ''' Counterpart of UpdateStartPoint. It moves the end angle and keeps the start, with the turn
     ''' chosen relative to the start.
     ''' </summary>
-    Public Function UpdateEndPoint(ByVal NewPont As PointD) As Boolean
+    Public Function UpdateEndPoint(ByVal NewPont As PointD) As Boolean Implements IComponent.UpdateEndPoint
         Dim HoleSweep As Double = Me.SweepAngle
         Dim HoleVector As New VectorComponent
         HoleVector.GenerateFromStartPointEndPoint(Me.BrabeRen, NewPont)

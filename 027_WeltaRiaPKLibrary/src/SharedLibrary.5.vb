@@ -178,7 +178,7 @@ Partial Public Class SharedLibrary
         ''' <returns>DrawingOffsetList</returns>
         ''' <remarks></remarks>
         Public Shared Function GetWindowDrawingOffsets(ByVal window As AWindow, _
-                                                       ByRef OffsetCache As WeltaRia.ZALDETIACacheGeneric(Of String, DrawingOffsetList)) As DrawingOffsetList
+                                                       ByRef OffsetCache As ZALDETIACacheGeneric(Of String, DrawingOffsetList)) As DrawingOffsetList
             Dim intSeriesID As Integer = window.SeriesID
             Dim intSeriesIDFallBack As Integer = 0
             Dim ptProductType As ProductTypes = window.ProductType
@@ -493,10 +493,10 @@ Partial Public Class SharedLibrary
         ''' Generates a PK LayerContainer from an array of IComponents.
         ''' </summary>
         ''' <param name="LayerName">String: Name of layer to create.</param>
-        ''' <param name="SourceComponents">ZALDETIA.ComponentServices.IComponent()</param>
+        ''' <param name="SourceComponents">IComponent()</param>
         ''' <returns>ZALDETIA.Controls.RenderControl.Primes.LayerContainer</returns>
-        ''' <remarks>At the time of creating this method GetPrimeList in ZALDETIA.ComponentServices.IComponent had not been implemented.</remarks>
-        Public Shared Function GenerateGenericLayer(ByVal LayerName As String, ByVal SourceComponents() As ZALDETIA.ComponentServices.IComponent) As ZALDETIA.Controls.RenderControl.Primes.LayerContainer
+        ''' <remarks>At the time of creating this method GetPrimeList in IComponent had not been implemented.</remarks>
+        Public Shared Function GenerateGenericLayer(ByVal LayerName As String, ByVal SourceComponents() As IComponent) As ZALDETIA.Controls.RenderControl.Primes.LayerContainer
             ' All components add their primes to this one layer, in array order.
             Dim oLayer As New ZALDETIA.Controls.RenderControl.Primes.LayerContainer(LayerName)
 
@@ -545,16 +545,16 @@ Partial Public Class SharedLibrary
         ''' KeyNotFoundException.
         ''' </summary>
         Public Shared Function GetHalfPlanIntersectionComponents(ByVal TestComponents() As IComponent) As IComponent()
-            Dim oResultComponentList As New List(Of ZALDETIA.ComponentServices.IComponent)
-            Dim oLines As New List(Of ZALDETIA.ComponentServices.IComponent)
+            Dim oResultComponentList As New List(Of IComponent)
+            Dim oLines As New List(Of IComponent)
             Dim oIntersectionPoints As New List(Of ZALDETIA.DataModel.PointD)
             Dim oPointCompParing As New List(Of ZALDETIA.ComponentServices.PointComponentsParing)
-            Dim oTestLinesDict As New Dictionary(Of ZALDETIA.ComponentServices.IComponent, ZALDETIA.DataModel.PointD())
+            Dim oTestLinesDict As New Dictionary(Of IComponent, ZALDETIA.DataModel.PointD())
 
             Dim PointCount As Integer
 
             'create points for check to make sure the component passes on the correct half plan
-            For Each comp As ZALDETIA.ComponentServices.IComponent In TestComponents
+            For Each comp As IComponent In TestComponents
                 Select Case comp.ComponentType
                     Case ComponentTypes.Line
                         Dim oPointList As New List(Of PointD)
@@ -632,9 +632,9 @@ Partial Public Class SharedLibrary
             ' A point passes only if its pairing Value equals the number of boundaries, that
             ' is, it agrees with every extended line and arc.
             PointCount = oLines.Count
-            Dim oIntersectionPointComps As New List(Of ZALDETIA.ComponentServices.IComponent)
+            Dim oIntersectionPointComps As New List(Of IComponent)
 
-            For Each comp As ZALDETIA.ComponentServices.IComponent In TestComponents
+            For Each comp As IComponent In TestComponents
                 Dim blnPass As Boolean = True
                 ' A component is kept only if all of its test points pass. A component with no
                 ' test points passes.
@@ -653,7 +653,7 @@ Partial Public Class SharedLibrary
             ' is paired with the kept components that pass through it.
             For Each aOverlapPoint In GetPointOverlapParings(oIntersectionPoints.ToArray, oLines.ToArray)
                 If aOverlapPoint.Value = PointCount Then
-                    Dim oNewCompList As New List(Of ZALDETIA.ComponentServices.IComponent)
+                    Dim oNewCompList As New List(Of IComponent)
 
                     For Each comp In oIntersectionPointComps
                         If comp.IsPointOnLine(aOverlapPoint.Key) Then

@@ -606,7 +606,7 @@ Partial Public Class SharedLibrary
 
             Dim z As Integer
 
-            Dim Values As PKLibrary.SharedLibrary.CalcComLengthHelpers.CompSettings
+            Dim Values As CompSettings
             ' The first pass uses the negated DLO offsets. Its segments are kept in tempSR and
             ' recorded on the glass.
             With Values

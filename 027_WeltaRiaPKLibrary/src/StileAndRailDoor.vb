@@ -1,4 +1,4 @@
-Imports WeltaRia.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports System.Xml
 
 Public Class StileAndRailDoor

@@ -128,7 +128,7 @@ Public Class SwingingOperationAdorner : Inherits AOperationAdorner
 
     End Sub
 
-    Public Overrides Sub Recalculate(ByVal RecalculationSource As AAdvacnedDrawingParametric, ByVal LastRecalculationSource As AAdvacnedDrawingParametric, ByVal RecalculationDirection As AAdvacnedDrawingParametric.RecalculationDirections)
+    Public Overrides Sub Recalculate(ByVal RecalculationSource As AAdvacnedDrawingParametric, ByVal LastRecalculationSource As AAdvacnedDrawingParametric, ByVal RecalculationDirection As RecalculationDirections)
         Components.Clear()
 
         ' NotSpecified matches no case, and because Components was just cleared, nothing is
@@ -260,7 +260,7 @@ Public Class SlidingOperationAdorner : Inherits AOperationAdorner
 
     End Sub
 
-    Public Overrides Sub Recalculate(ByVal RecalculationSource As AAdvacnedDrawingParametric, ByVal LastRecalculationSource As AAdvacnedDrawingParametric, ByVal RecalculationDirection As AAdvacnedDrawingParametric.RecalculationDirections)
+    Public Overrides Sub Recalculate(ByVal RecalculationSource As AAdvacnedDrawingParametric, ByVal LastRecalculationSource As AAdvacnedDrawingParametric, ByVal RecalculationDirection As RecalculationDirections)
         Components.Clear()
 
         ' An unset size defaults to one third of the adorned ADP. Once positive it is kept, so

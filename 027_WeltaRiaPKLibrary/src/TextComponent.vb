@@ -109,7 +109,7 @@ Public Class TextComponent
 	''' The property is typed Object but always holds a Boolean. The setter throws
 	''' InvalidCastException for values that CBool cannot convert.
 	''' </summary>
-	Public Property KeepColorWhenSelected As Object
+	Public Property KeepColorWhenSelected As Object Implements IComponent.KeepColorWhenSelected
 		Get
 			Return bKeepColorWhenSelected
 		End Get
@@ -157,7 +157,7 @@ Public Class TextComponent
 	Public Function GenerateGeneralPrimeList() As ZALDETIA.Controls.RenderControl.Primes.ADrawItems() Implements IComponent.GenerateGeneralPrimeList
 		Return (New ZALDETIA.Controls.RenderControl.Primes.ADrawItems() {Me.GeneratePrime()})
 	End Function
-	Public Function GeneratePrime() As ZALDETIA.Controls.RenderControl.Primes.DrawText Implements IComponent.GeneratePrime
+	Public Function GeneratePrime() As ZALDETIA.Controls.RenderControl.Primes.DrawText
 		Dim oDrawText As ZALDETIA.Controls.RenderControl.Primes.DrawText
 		' The drawn text sits Size to the left of and below StartPoint. The angle is passed as
 		' 0 here and set afterwards, so the extra X shift below applies only to rotated text.
@@ -288,7 +288,7 @@ Public Class TextComponent
 	''' True returned, only when the source reports ComponentTypes.Text. The CType cast throws
 	''' if such a source is not a TextComponent.
 	''' </summary>
-	Public Function Copy(ByVal SourceComponent As IComponent) As Boolean
+	Public Function Copy(ByVal SourceComponent As IComponent) As Boolean Implements IComponent.Copy
 		Dim bReturnValue As Boolean = False
 		Me.ID = SourceComponent.ID
 		Me.ComponentLocation = SourceComponent.ComponentLocation
@@ -312,7 +312,7 @@ Public Class TextComponent
 		Return True
 	End Function
 	<Obsolete("Not used for TextComponent")> _
-	Public Function UpdateEndPoint(ByVal NewPont As PointD) As Boolean
+	Public Function UpdateEndPoint(ByVal NewPont As PointD) As Boolean Implements IComponent.UpdateEndPoint
 		Return False
 	End Function
 
@@ -321,7 +321,7 @@ Public Class TextComponent
 	''' </summary>
 	''' <returns>The Path String for this LineSegment</returns>
 	''' <remarks></remarks>
-	Public Function GetDXFPathString(ByVal LayerName As String) As String
+	Public Function GetDXFPathString(ByVal LayerName As String) As String Implements IComponent.GetDXFPathString
 		Dim strPathString As String
 		Dim ColorStr As String
 		ColorStr = ZALDETIA.Controls.RenderControl.Primes.MyUtility.Color2ACI(Me.Color)
@@ -334,7 +334,7 @@ Public Class TextComponent
 		Return strPathString
 	End Function
 
-	Public Function GetXAMLPathString() As String
+	Public Function GetXAMLPathString() As String Implements IComponent.GetXAMLPathString
 		Dim strPathString As String
 		' Y is negated to flip the vertical axis for XAML, and F3 gives three decimals, e.g.
 		' (1.5, 2) becomes "M 1.500,-2.000 ".

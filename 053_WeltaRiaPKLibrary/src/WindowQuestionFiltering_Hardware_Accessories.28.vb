@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Imports WeltaRia.CommonConstants
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports ZALDETIA.Debug
 Imports WeltaRia.CommonSharedFunctions
 Imports WeltaRia

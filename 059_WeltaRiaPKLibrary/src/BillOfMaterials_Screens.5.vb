@@ -8,8 +8,7 @@ Imports ZALDETIA.Debug
 Imports TormeVex
 Imports WeltaRia
 Imports ZALDETIA.DataAccessInterface
-Imports WeltaRia.CSSharedFunctions
-
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Partial Public Class BillOfMaterials_Screens : Inherits VSAPKLibrary
 
 #Region "Screens"

@@ -1,7 +1,6 @@
 Imports WeltaRia.VSAPKLibraryCode
 Imports TormeVex
-Imports WeltaRia.SharedLibrary
-
+Imports WeltaRia.PKLibrary.SharedLibrary
 Partial Public Class WindowQuestionFiltering_Service
     Inherits VSAPKLibrary
 

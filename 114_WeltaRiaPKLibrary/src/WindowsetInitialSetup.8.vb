@@ -2,7 +2,7 @@ Imports System.Collections.Generic
 Imports WeltaRia.CommonProcedures
 Imports TormeVex
 Imports WeltaRia
-Imports WeltaRia.CommonConstants
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports WeltaRia.Library
 
 

@@ -1,7 +1,7 @@
 Imports System.Collections
 Imports TormeVex
 Imports WeltaRia
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class BillOfMaterials_Glass
   Inherits VSAPKLibrary

@@ -9,4 +9,5 @@ Public Enum MullIntersectionActions
     FillWithLongest
     FillWithThroughMull
     None
+    Pic_6f
 End Enum

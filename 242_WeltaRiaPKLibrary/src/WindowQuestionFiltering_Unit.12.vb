@@ -1,6 +1,5 @@
 Imports WeltaRia
-Imports WeltaRia.CommonConstants
-
+Imports WeltaRia.PKLibrary.CommonConstants
 Partial Public Class WindowQuestionFiltering_Unit
     Inherits VSAPKLibrary
 

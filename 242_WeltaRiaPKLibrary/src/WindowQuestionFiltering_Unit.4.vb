@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.Math
 Imports WeltaRia
-Imports WeltaRia.CommonConstants
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports WeltaRiaInterface
 Imports WeltaRia.Interface.Data.DataAccessInterface
 Imports WeltaRia.DataAccess

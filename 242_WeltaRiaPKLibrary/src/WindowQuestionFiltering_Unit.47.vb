@@ -1,9 +1,8 @@
 Option Strict Off
 Option Explicit On
 Imports WeltaRia
-Imports WeltaRia.CSSharedFunctions
-Imports WeltaRia.CommonConstants
-
+Imports WeltaRia.PKLibrary.CSSharedFunctions
+Imports WeltaRia.PKLibrary.CommonConstants
 Partial Public Class WindowQuestionFiltering_Unit
 Inherits VSAPKLibrary
 

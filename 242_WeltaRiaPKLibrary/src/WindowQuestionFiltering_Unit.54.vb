@@ -1,4 +1,4 @@
-Imports WeltaRia.CommonConstants
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports System.String
 Imports Microsoft.VisualBasic
 Imports WeltaRia

@@ -1,4 +1,4 @@
-Imports WeltaRia.CommonConstants
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports WeltaRia.CommonFunctions
 Imports WeltaRia.CommonModule
 Imports WeltaRia.PKSharedFunctions

@@ -1,5 +1,5 @@
 Imports System.Text.RegularExpressions
-Imports WeltaRia.CommonConstants
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports WeltaRia.CommonWindowInit
 Imports WeltaRia.InventoryFilterGeneration
 Imports WeltaRia.MullHelpers

@@ -3,8 +3,8 @@ Option Explicit On
 Imports System.Math
 Imports TormeVex.GeneralMath
 Imports WeltaRia
-Imports SharedLibrary
-Imports SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 
 Partial Public Class WindowQuestionFiltering_Glass
     Inherits VSAPKLibrary

@@ -3,7 +3,7 @@
 Imports WeltaRia
 Imports WeltaRia.VSACommon
 Imports WeltaRia.Windows
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 
 #End Region

@@ -1,6 +1,5 @@
 Imports WeltaRia
-Imports WeltaRia.CommonConstants
-
+Imports WeltaRia.PKLibrary.CommonConstants
 Partial Public Class WrappingQuestionFiltering_Casing
     Inherits VSAPKLibrary
 

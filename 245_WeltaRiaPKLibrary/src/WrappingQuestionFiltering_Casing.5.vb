@@ -1,5 +1,5 @@
 Partial Public Class WrappingQuestionFiltering_Casing
-    Inherits WeltaRia.ZALVOZOLibrary
+    Inherits VSAPKLibrary
 
 #Region "Casing-Jambs-Trim \\  Doors Sills"
     ''' <summary>

@@ -2,7 +2,7 @@ Imports System.Math
 Imports TormeVex
 Imports ZALDETIA.Language
 Imports WeltaRia
-Imports MullHelpers
+Imports WeltaRia.PKLibrary.MullHelpers
 Imports System.Collections.Generic
 
 

@@ -1,6 +1,6 @@
 Imports WeltaRia
 Imports ZALDETIA.Controls.RenderControl
-Imports SharedLibrary.CalcComLengthHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.CalcComLengthHelpers
 
 
 Partial Public Class GrilleAppQuestionFiltering_Grids

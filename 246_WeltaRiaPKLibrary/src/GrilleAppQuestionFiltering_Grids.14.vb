@@ -1,6 +1,6 @@
 Imports WeltaRia
 Imports ZALDETIA.PKTables
-Imports WeltaRia.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports WeltaRia.SharedLibrary.Enumerations
 Imports WeltaRia.SharedLibrary.Calcs.Tolerance
 

@@ -3,7 +3,7 @@ Option Explicit On
 Imports System.Math
 Imports WeltaRia
 Imports TormeVex
-Imports SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 Imports [Interface].ParadigmPlusInterface
 Imports [Interface].ParadigmPlusInterfaces
 Imports [Interface].BomInterface

@@ -2,7 +2,7 @@ Imports WeltaRia
 Imports TormeVex
 Imports ZALDETIA.PKLibrary
 Imports ZALDETIA.CommonData
-Imports WeltaRia.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports WeltaRia.VSAProfilesDataSetTableAdapters
 Imports ZALDETIA.CommonData.CommonDataSetTableAdapters
 

@@ -4,7 +4,7 @@ Imports System.Collections.Generic
 Imports ZALDETIA.Services
 Imports ZALDETIA.Controls.RenderControl
 Imports TraceLib
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class GrilleAppQuestionFiltering_Grids
     Inherits VSAPKLibrary

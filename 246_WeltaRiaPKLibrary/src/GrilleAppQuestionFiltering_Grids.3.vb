@@ -1,5 +1,3 @@
-Imports Interop.ICI3rdParty
-Imports Interop.ICI
 Imports ZALDETIA.Services
 Imports System.ComponentModel
 Imports ZALDETIA.Services.Windows9x

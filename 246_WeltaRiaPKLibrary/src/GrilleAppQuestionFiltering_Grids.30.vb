@@ -2,7 +2,7 @@
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
 Imports System.Math
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class GrilleAppQuestionFiltering_Grids
     Inherits WeltaRia.VSAPKLibrary

@@ -14,8 +14,8 @@ Imports TormeVex.GeneralEnumerations
 Imports ZALDETIA.Interface
 Imports WeltaRia
 Imports WeltaRia.Answer
-Imports WeltaRia.CSSharedFunctions
-Imports WeltaRia.CommonConstants
+Imports WeltaRia.PKLibrary.CSSharedFunctions
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports WeltaRia.DimensionEnums
 Imports WeltaRia.Dimension
 Imports WeltaRia.ExpressionDictionary

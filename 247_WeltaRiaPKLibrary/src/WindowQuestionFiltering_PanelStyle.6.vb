@@ -1,6 +1,6 @@
 Imports WeltaRia
-Imports WeltaRia.CommonConstants
-Imports WeltaRia.CSSharedFunctions
+Imports WeltaRia.PKLibrary.CommonConstants
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports WeltaRia.CustomCommonFunctions
 Imports WeltaRia.CustomConstants
 

@@ -4,10 +4,10 @@ Option Explicit On
 Imports System.Math
 Imports ZALDETIA.Protocol
 Imports WeltaRia.Data
-Imports WeltaRia.SharedLibrary
-Imports WeltaRia.CommonConstants
+Imports WeltaRia.PKLibrary.SharedLibrary
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports WeltaRia.CallWindowDimensionsLogic
-Imports WeltaRia.CSSharedFunctions
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports WeltaRia.DataAccess
 Imports TormeVex
 

@@ -6,7 +6,7 @@ Imports System.Data.OleDb
 Imports ZALDETIA.ClassLibrary
 Imports WeltaRia
 Imports ZALDETIA.DataAccessInterface
-Imports SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 Imports VB = Microsoft.VisualBasic
 Imports WeltaRia.ProductCreation
 

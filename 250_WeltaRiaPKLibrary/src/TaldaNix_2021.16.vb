@@ -5,7 +5,7 @@ Imports ZALDETIA.ComponentLibrary
 Imports ZALDETIA.DataLibrary
 Imports ZALDETIA.Interface
 Imports ZALDETIA.Services
-Imports WeltaRia.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports WeltaRia.SharedLibrary.CommonConstants
 
 Partial Public Class TaldaNix_2021

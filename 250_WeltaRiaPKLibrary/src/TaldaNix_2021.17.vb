@@ -1,6 +1,6 @@
 Imports System.Math
 Imports TormeVex
-Imports CSSharedFunctions
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 
 Partial Public Class TaldaNix_2021
     Inherits VSAPKLibrary

@@ -2,7 +2,7 @@ Imports WeltaRia.CoreClasses
 Imports WeltaRia.VSAFunctionLibrary
 Imports TormeVex
 Imports ZALDETIA.ParadigmHelperLibrary
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports System.Math
 Imports WeltaRia
 Imports PKLibrary.DataAccess

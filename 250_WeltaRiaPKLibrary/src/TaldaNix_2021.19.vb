@@ -8,7 +8,7 @@ Imports ZALDETIA.Services
 Imports ZALDETIA.Services.PricingSupport
 Imports TormeVex
 Imports ZALDETIA.DataAccessInterface
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Partial Public Class TaldaNix_2021
     Inherits VSAPKLibrary
 

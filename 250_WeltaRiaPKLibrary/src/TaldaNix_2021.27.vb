@@ -1,7 +1,7 @@
 Imports System.Math
 
 Imports WeltaRia
-Imports SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 Imports TormeVex.GeneralExtensions
 Imports TormeVex.GeneralMath
 Imports TormeVex.GeneralDataType

@@ -1,7 +1,7 @@
 Imports System.Collections.ObjectModel
 Imports WeltaRia
 Imports WeltaRia.Data
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports ZALDETIA.Language
 Imports TormeVex
 Imports ZALDETIA.Enumerations

@@ -1,4 +1,4 @@
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports ZALDETIA.Services
 #Region " Imports "
 

@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports WeltaRia
 Imports TormeVex
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class TaldaNix_2021
     Inherits VSAPKLibrary

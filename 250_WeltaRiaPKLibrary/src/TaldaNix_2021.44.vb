@@ -1,6 +1,6 @@
 Imports WeltaRia
 Imports TormeVex
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
 

@@ -1,6 +1,6 @@
 Imports WeltaRia
 Imports TormeVex.GeneralMath
-Imports SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 Partial Public Class TaldaNix_2021
     Inherits VSAPKLibrary
 

@@ -1,6 +1,6 @@
 Imports WeltaRia
-Imports WeltaRia.CSSharedFunctions
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.CSSharedFunctions
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class TaldaNix_2021
     Inherits VSAPKLibrary

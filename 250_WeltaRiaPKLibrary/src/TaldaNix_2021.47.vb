@@ -5,8 +5,7 @@ Imports WeltaRia.PKLibrary.PricingStackShared
 Imports WeltaRia.SharedLibrary.StringParsing
 Imports TormeVex
 Imports WeltaRia.Data.DataAccess
-Imports WeltaRia.SharedLibrary
-
+Imports WeltaRia.PKLibrary.SharedLibrary
 #End Region '"Imports"
 
 Partial Public Class TaldaNix_2021

@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System.Math
 Imports WeltaRia
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports TormeVex.GeneralMath
 
 Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary

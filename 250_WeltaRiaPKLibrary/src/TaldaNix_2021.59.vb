@@ -1,4 +1,4 @@
-Imports SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 Imports WeltaRia
 Imports WeltaRia.PK0_ExtendedData
 Imports WeltaRia.Data

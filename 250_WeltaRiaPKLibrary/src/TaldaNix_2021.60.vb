@@ -2,11 +2,11 @@ Option Strict Off
 Option Explicit On
 
 Imports TormeVex
-Imports WeltaRia.CSSharedFunctions
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports ZALDETIA.Contracts
 Imports ZALDETIA.ParadigmF1
 Imports PKEnums = ZALDETIA.Contracts.Global.Pricekey.enumPriceKey
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class TaldaNix_2021
     Inherits VSAPKLibrary

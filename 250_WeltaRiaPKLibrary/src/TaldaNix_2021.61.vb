@@ -1,7 +1,7 @@
 Imports TormeVex
 Imports ZALDETIA.DataAccessInterface
 Imports WeltaRia
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
 

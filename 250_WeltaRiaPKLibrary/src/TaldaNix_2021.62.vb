@@ -1,10 +1,10 @@
 Imports System.Math
 Imports ZALDETIA.DataServices.Settings
 Imports ZALDETIA.DataServices
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports System.Drawing
 Imports TormeVex
-Imports WeltaRia.CommonConstants
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports System.Data
 Imports System.Data.SqlClient
 Partial Public Class TaldaNix_2021

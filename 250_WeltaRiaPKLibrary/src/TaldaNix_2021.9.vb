@@ -1,6 +1,6 @@
 Imports System.Math
 Imports WeltaRia.VSACommon
-Imports CSSharedFunctions
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 
 Partial Public Class TaldaNix_2021
     Inherits VSAPKLibrary

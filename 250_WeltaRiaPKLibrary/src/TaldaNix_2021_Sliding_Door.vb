@@ -1,7 +1,7 @@
 Imports WeltaRia
 Imports WeltaRia.Data
 Imports TormeVex
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class TaldaNix_2021
     Inherits ParadigmPlus.VSAPKLibrary

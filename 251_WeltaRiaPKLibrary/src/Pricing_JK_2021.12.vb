@@ -10,7 +10,7 @@ Imports WeltaRia.Constants
 Imports WeltaRia.VSA
 Imports TormeVex
 Imports System.Math
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class Pricing_JK_2021
     Inherits WeltaRia.VSAPKLibrary

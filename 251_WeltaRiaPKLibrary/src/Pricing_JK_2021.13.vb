@@ -4,7 +4,7 @@ Option Explicit On
 Imports WeltaRia.ClassLibrary
 Imports WeltaRia.Interface
 Imports TormeVex
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports ZALDETIA.PK1016.CommonFunctions_CC
 Imports ZALDETIA.PK1016.Constants
 

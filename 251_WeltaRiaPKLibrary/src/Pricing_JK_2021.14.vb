@@ -1,8 +1,8 @@
 Imports System.Math
 Imports WeltaRia.PKLibrary.DBPricing
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports WeltaRia.Data
-Imports CSSharedFunctions
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports TormeVex
 
 Partial Public Class Pricing_JK_2021

@@ -5,7 +5,7 @@ Imports TormeVex
 Imports ZALDETIA.PrimusLibrary
 Imports System.String
 Imports EwgJobTools
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class Pricing_JK_2021
     Inherits WeltaRia.VSAPKLibrary

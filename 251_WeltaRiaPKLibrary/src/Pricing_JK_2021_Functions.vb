@@ -1,7 +1,7 @@
 Imports ZALDETIA.DataServices
 Imports WeltaRia.VerificationRules
 Imports WeltaRia.Data
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports CommonConstants = WeltaRia.CommonLibrary.CommonConstants
 
 Imports WeltaRia.Contracts

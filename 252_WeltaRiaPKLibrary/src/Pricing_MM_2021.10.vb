@@ -5,7 +5,7 @@ Imports TormeVex
 Imports System.Math
 Imports TormeVex.NumberSystemTypes
 Imports WeltaRia.PKLibrary.Constants
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Partial Public Class Pricing_MM_2021
     Inherits WeltaRia.VSAPKLibrary
 

@@ -1,6 +1,6 @@
 Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports TormeVex
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Partial Public Class Pricing_MM_2021
     Inherits VSAPKLibrary
 

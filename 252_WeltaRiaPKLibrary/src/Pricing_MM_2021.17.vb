@@ -4,7 +4,7 @@ Imports TormeVex
 Imports ZALDETIA.Interface
 Imports WeltaRia.VSA
 Imports WeltaRia
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports System
 Imports System.Data.SqlClient
 

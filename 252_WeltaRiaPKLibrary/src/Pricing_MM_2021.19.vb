@@ -1,5 +1,4 @@
-Imports WeltaRia.CSSharedFunctions
-
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Partial Public Class Pricing_MM_2021
     Inherits VSAPKLibrary
 

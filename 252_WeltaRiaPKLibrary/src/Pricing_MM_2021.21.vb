@@ -1,7 +1,7 @@
 Imports WeltaRia.VSAAccessoryPricing
 Imports WeltaRia.VSACommon
 Imports TormeVex
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports TormeVex.GeneralMath
 Imports WeltaRia.PKLibrary.CommonConstants
 Imports WeltaRia.PKLibrary.DBF

@@ -1,8 +1,8 @@
 Imports ZALDETIA.Data
 Imports System.Data.SqlClient
 Imports TormeVex
-Imports SharedLibrary
-Imports SharedLibrary.Enums
+Imports WeltaRia.PKLibrary.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary.Enums
 Imports System.Linq
 
 Partial Public Class Pricing_MM_2021

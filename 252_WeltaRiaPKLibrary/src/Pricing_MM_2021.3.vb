@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 Imports TormeVex
 Imports WeltaRia
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class Pricing_MM_2021
     Inherits VSAPKLibrary

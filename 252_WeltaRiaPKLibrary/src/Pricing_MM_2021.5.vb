@@ -4,7 +4,7 @@ Option Explicit On
 Imports System.Math
 Imports TormeVex
 Imports WeltaRia.[Interface]
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports WeltaRia
 
 Partial Public Class Pricing_MM_2021

@@ -1,4 +1,4 @@
-Imports SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 Imports TormeVex.GeneralMath
 Partial Public Class Pricing_MM_2021
 	Inherits VSAPKLibrary

@@ -2,7 +2,7 @@ Imports WeltaRia
 Imports WeltaRia.Data
 Imports TormeVex
 Imports ZALDETIA.DataAccess
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class Pricing_RH_2021
     Inherits VSAPKLibrary

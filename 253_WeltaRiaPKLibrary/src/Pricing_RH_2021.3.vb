@@ -1,6 +1,6 @@
 Imports TormeVex
 Imports WeltaRia.Data
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class Pricing_RH_2021
     Inherits VSAPKLibrary

@@ -1,5 +1,5 @@
 Imports WeltaRia
-Imports SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 Imports TormeVex.GeneralMath
 
 Partial Public Class Pricing_RH_2021

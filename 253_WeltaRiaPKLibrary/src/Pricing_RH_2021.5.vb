@@ -1,5 +1,5 @@
 Imports TormeVex
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 
 Partial Public Class Pricing_RH_2021 : Inherits VSAPKLibrary

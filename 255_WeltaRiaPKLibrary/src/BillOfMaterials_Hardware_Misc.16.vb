@@ -1,6 +1,6 @@
 Imports TormeVex
 Imports WeltaRia
-Imports WeltaRia.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports ZALDETIA.WindowClassLibrary
 Imports ZALDETIA.WindowClassLibrary.CalculationLibrary
 Imports System.Math

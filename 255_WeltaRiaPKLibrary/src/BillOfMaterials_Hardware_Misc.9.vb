@@ -8,9 +8,9 @@ Imports WeltaRia.VSACheckRoutines
 Imports WeltaRia.VSAGlassRoutines
 Imports ZALDETIA.Services
 Imports ZALDETIA.SharedLibrary
-Imports SharedLibrary.CalcComLengthHelpers
-Imports SharedLibrary.GlazingHelpers
-Imports SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.CalcComLengthHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.GlazingHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 
 Partial Public Class BillOfMaterials_Hardware_Misc
     Inherits VSAPKLibrary

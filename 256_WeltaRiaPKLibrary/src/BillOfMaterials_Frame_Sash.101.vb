@@ -1,5 +1,5 @@
 Imports TormeVex
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class BillOfMaterials_Frame_Sash
     Inherits VSAPKLibrary

@@ -8,7 +8,7 @@ Imports PK1.PKDatabaseLibrary
 Imports PKShared
 Imports ZALDETIA.PKBusiness
 Imports ZALDETIA.WindowClassLibrary
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports PK1.StatusUpdate
 
 Partial Public Class BillOfMaterials_Frame_Sash

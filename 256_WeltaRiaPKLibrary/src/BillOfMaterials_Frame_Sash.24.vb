@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports WeltaRia
 Imports TormeVex
 Partial Public Class BillOfMaterials_Frame_Sash

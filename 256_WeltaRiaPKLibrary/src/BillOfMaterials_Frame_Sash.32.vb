@@ -8,8 +8,8 @@ Imports ZALDETIA.Utilities
 Imports TormeVex
 Imports WeltaRia
 Imports ZALDETIA.UDFSystem
-Imports SharedLibrary.PartsList
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary.PartsList
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports WindowClassLibrary
 
 Partial Public Class BillOfMaterials_Frame_Sash

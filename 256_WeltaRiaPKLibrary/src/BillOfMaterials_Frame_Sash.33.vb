@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports TormeVex
 Imports WeltaRia
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class BillOfMaterials_Frame_Sash
 	Inherits VSAPKLibrary

@@ -14,7 +14,7 @@ Imports PK2Library
 Imports PK3Library.CalculateParts
 Imports PKGlassCalculate
 Imports ZALDETIA.Library
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Partial Public Class BillOfMaterials_Frame_Sash
     Inherits VSAPKLibrary
 
@@ -26,8 +26,8 @@ Partial Public Class BillOfMaterials_Frame_Sash
     ''' (head and sides) and 2011 (sill) set values. Any other profile leaves every offset and
     ''' the thickness at zero and both joints as Miter.
     ''' </summary>
-    Private Function GetOffsets_Frame_WoodCasement(ByVal Common As VSACommon, ByVal strOrientaion As String, ByVal strProfile As String) As CalcComLengthHelpers.CompSettings
-        Dim MilledComps As New CalcComLengthHelpers.CompSettings
+    Private Function GetOffsets_Frame_WoodCasement(ByVal Common As VSACommon, ByVal strOrientaion As String, ByVal strProfile As String) As CompSettings
+        Dim MilledComps As New CompSettings
         Dim PartSeriesName As String = Common.Windows(0).SeriesName
         Dim overlay As Single = 0
         Dim RectHead As String = "Miter"
@@ -182,9 +182,9 @@ Partial Public Class BillOfMaterials_Frame_Sash
     ''' Adds one stop part per segment, then fills in lengths and instructions for every part in
     ''' the assembly that still has no Cut Length.
     ''' </summary>
-    Private Sub CreateBOMParts_CasementStops(ByVal oWindow As AWindow, ByVal oAssembly As MultilevelBom, ByVal StopsSegments() As CalcComLengthHelpers.CompSegment)
+    Private Sub CreateBOMParts_CasementStops(ByVal oWindow As AWindow, ByVal oAssembly As MultilevelBom, ByVal StopsSegments() As CompSegment)
         Dim Common As VSACommon = CType(oWindow.ParentCommon, VSACommon)
-        Dim StopsCompSettings As CalcComLengthHelpers.CompSettings
+        Dim StopsCompSettings As CompSettings
         Dim strOperation As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model")
         Dim strHinging As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Hinging")
         Dim nPartNum As Integer = 0
@@ -193,7 +193,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         ' The rotated array replaces the parameter, and the length calculation below uses it
         ' again. Both loops therefore see the segments in the same order.
         StopsSegments = CSSharedFunctions.RotateCompSegments(StopsSegments)
-        For Each CompSegment As CalcComLengthHelpers.CompSegment In StopsSegments
+        For Each CompSegment As CompSegment In StopsSegments
             Dim strPartProfile As String = ""
             Dim rect_width As Single = 0
             Dim sill_offset As Single = 0
@@ -251,8 +251,8 @@ Partial Public Class BillOfMaterials_Frame_Sash
             If oPart.Instructions.Item("Cut Length") Is Nothing Then
                 ' Lengths are worked out from the same rotated stop segments for each part.
                 ' Only that part's settings from WoodGetFrameCompSettings differ.
-                Dim FrameSegments() As CalcComLengthHelpers.CompSegment = CalcComLengthHelpers.CalcCompLengths(StopsSegments, WoodGetFrameCompSettings(oAssembly, oPart))
-                Dim SegmentArray() As CalcComLengthHelpers.CompSegment = CSSharedFunctions.RotateCompSegments(FrameSegments)
+                Dim FrameSegments() As CompSegment = CalcComLengthHelpers.CalcCompLengths(StopsSegments, WoodGetFrameCompSettings(oAssembly, oPart))
+                Dim SegmentArray() As CompSegment = CSSharedFunctions.RotateCompSegments(FrameSegments)
                 WoodPopulateGeoBomInstructionValues(oWindow, oAssembly, oPart, SegmentArray)
 
                 Dim newInstruction As New MultilevelBomInstruction("Parent Assembly", "Frame")
@@ -296,8 +296,8 @@ Partial Public Class BillOfMaterials_Frame_Sash
     ''' Only 4058 (head and sides) and 4056 (sill cover) set values. Profiles 4060 and 4061 fall
     ''' through with zero offsets and thickness and Miter joints, just like an empty profile.
     ''' </summary>
-    Private Function GetOffsets_Stops_WoodCasement(ByVal Common As VSACommon, ByVal strOrientaion As String, ByVal strProfile As String) As CalcComLengthHelpers.CompSettings
-        Dim MilledComps As New CalcComLengthHelpers.CompSettings
+    Private Function GetOffsets_Stops_WoodCasement(ByVal Common As VSACommon, ByVal strOrientaion As String, ByVal strProfile As String) As CompSettings
+        Dim MilledComps As New CompSettings
         Dim PartSeriesName As String = Common.Windows(0).SeriesName
         Dim Overlay As Single = 0
         Dim RectHead As String = "Miter"

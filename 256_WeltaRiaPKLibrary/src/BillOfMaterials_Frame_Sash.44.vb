@@ -2,7 +2,7 @@ Imports TormeVex
 Imports ZALDETIA.ClassLibrary
 Imports ZALDETIA.WindowClassLibrary
 Imports WeltaRia
-Imports SharedLibrary.CalcComLengthHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.CalcComLengthHelpers
 Partial Public Class BillOfMaterials_Frame_Sash : Inherits VSAPKLibrary
 
 

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports CABOTLib
-Imports CSSharedFunctions
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports TormeVex
 Imports TormeVex.Objects
 Imports WeltaRia
@@ -10,7 +10,7 @@ Imports WeltaRia.Objects
 Imports ZALDETIA.IQLibrary
 Imports ZALDETIA.WorkflowLibrary
 Imports Microsoft.VisualBasic.ControlChars
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class BillOfMaterials_Frame_Sash
     Inherits VSAPKLibrary

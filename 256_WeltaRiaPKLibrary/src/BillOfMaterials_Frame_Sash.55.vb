@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 
 Imports TormeVex
-Imports SharedLibrary.CalcComLengthHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.CalcComLengthHelpers
 
 Partial Public Class BillOfMaterials_Frame_Sash
     Inherits WeltaRia.VSAPKLibrary

@@ -10,7 +10,7 @@ Imports TormeVex
 Imports TormeVex.MultilevelBom
 Imports TormeVex.MultilevelBomInstruction
 Imports TormeVex.MultilevelBomPart
-Imports SharedLibrary.CalcComLengthHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.CalcComLengthHelpers
 
 Partial Public Class BillOfMaterials_Frame_Sash
     Inherits WeltaRia.VSAPKLibrary

@@ -2,9 +2,9 @@ Option Strict Off
 Option Explicit On
 
 Imports TormeVex.GeneralMath
-Imports SharedLibrary.CalcComLengthHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.CalcComLengthHelpers
 Imports WeltaRia.ExtractionData
-Imports SharedLibrary.ComponentModification
+Imports WeltaRia.PKLibrary.SharedLibrary.ComponentModification
 
 Partial Public Class BillOfMaterials_Frame_Sash
     Inherits VSAPKLibrary

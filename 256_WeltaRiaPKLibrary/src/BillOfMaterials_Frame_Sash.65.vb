@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 Imports System.Collections.Generic
-Imports System.Collections.ICollection
 Imports System.Math
 Imports ZALDETIA.Tables
 Imports VB = Microsoft.VisualBasic

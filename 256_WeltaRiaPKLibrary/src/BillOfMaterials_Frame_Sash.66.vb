@@ -1,7 +1,7 @@
 Imports WeltaRia
 Imports TormeVex
 Imports ZALDETIA.ClassLibrary
-Imports CSSharedFunctions
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports Microsoft.VisualBasic
 Imports ZALDETIA.Interface
 Imports ZALDETIA.WindowClassLibrary

@@ -4,7 +4,7 @@ Imports System.String
 Imports ZALDETIA.Tools
 Imports WeltaRia
 Imports WeltaRia.Common
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports TormeVex
 Imports CompSettings = WeltaRia.VSACommon.BillOfMaterials.CompSettings
 
@@ -21,7 +21,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
     ''' aluminum outswing and ADA-compliant sill families. Shared-run parts are ordered once by
     ''' the first window of the run; per-segment parts are ordered for every segment.
     ''' </summary>
-    Private Sub CreateBOMParts_VistaLuxe_Sill(oWindow As WeltaRia.AWindow, oAssembly As TormeVex.MultilevelBom, oSegs() As CommonConstants.CompSegment, oSeg As CommonConstants.CompSegment)
+    Private Sub CreateBOMParts_VistaLuxe_Sill(oWindow As WeltaRia.AWindow, oAssembly As TormeVex.MultilevelBom, oSegs() As CompSegment, oSeg As CompSegment)
 
         'Sill parts are only created for horizontal segments
         If oSeg.Orientation <> Orientation.Horizontal Then Exit Sub

@@ -1,7 +1,6 @@
 Imports TormeVex
 Imports WeltaRia
-Imports WeltaRia.CommonConstants
-
+Imports WeltaRia.PKLibrary.CommonConstants
 Partial Public Class BillOfMaterials_Frame_Sash
     Inherits VSAPKLibrary
     'FW-353 Refactor CreateBOMParts_Forgent_XX

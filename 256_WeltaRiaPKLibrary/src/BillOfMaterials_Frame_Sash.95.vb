@@ -1,8 +1,8 @@
 Imports TormeVex
 Imports WeltaRia
 Imports ZALDETIA.WindowClassLibrary
-Imports CSSharedFunctions
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.CSSharedFunctions
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 
 Partial Public Class BillOfMaterials_Frame_Sash

@@ -3,7 +3,7 @@ Imports WeltaRia
 Imports ZALDETIA.PK1.KWindowTree
 Imports ZALDETIA.PK2.KPartTree
 Imports ZALDETIA.PK200.KPartEditorPlusTree
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Class BillOfMaterials_Frame_Sash
     Inherits VSAPKLibrary

@@ -1,11 +1,12 @@
 Option Strict Off
 Option Explicit On
 
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports WeltaRia
 Imports TormeVex
 Imports WeltaRia.PK1.ClassLibrary
 Imports WeltaRia.Library
-Imports WeltaRia.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports ZALDETIA.Interface
 Imports System.Math
 Imports TormeVex.clsProductWeldGroupLink

@@ -1,5 +1,5 @@
 Imports TormeVex
-Imports MullHelpers
+Imports WeltaRia.PKLibrary.MullHelpers
 
 Partial Public Class BillOfMaterials_Wrapping
     Inherits VSAPKLibrary

@@ -1,5 +1,5 @@
-Imports WeltaRia.CommonConstants
-Imports WeltaRia.CSSharedFunctions
+Imports WeltaRia.PKLibrary.CommonConstants
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports WeltaRia.CommonLibrary
 Partial Public Class BillOfMaterials_Wrapping
 

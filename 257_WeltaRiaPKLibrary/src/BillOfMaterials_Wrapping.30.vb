@@ -5,7 +5,7 @@ Imports System.Math
 Imports ZALDETIA.Components.Utils
 Imports ZALDETIA.Components.XmlMgt
 Imports ZALDETIA.ComponentLibraries
-Imports CSSharedFunctions
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports CommonConstants
 Partial Public Class BillOfMaterials_Wrapping
 	Inherits VSAPKLibrary

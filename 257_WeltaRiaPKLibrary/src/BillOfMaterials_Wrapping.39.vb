@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Math
-Imports WeltaRia.CSSharedFunctions
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports TormeVex.StringParsing
 Imports ZALDETIA.DataAccess.com.zaldetia.darwin
 Imports TormeVex

@@ -6,7 +6,7 @@ Imports WeltaRia.PKLibrary.MullHelpers
 Imports ZALDETIA.DataAccessInterface
 Imports WeltaRia.VSAJamb
 Imports WeltaRia.PKLibrary.CSSharedFunctions
-Imports SharedLibrary.CalcComLengthHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.CalcComLengthHelpers
 Imports WeltaRia.VSACommon
 Imports WeltaRia.VSAMull
 Partial Public Class BillOfMaterials_Wrapping
@@ -95,7 +95,7 @@ Partial Public Class BillOfMaterials_Wrapping
         Dim componentLengths() As CompSegment = CalcCompLengths(cs, VinylGetWrappingCompSettings(common, multiBom, casingInfo))
 
 
-        Dim rotatedCompLengths() As SharedLibrary.CalcComLengthHelpers.CompSegment = CSSharedFunctions.RotateCompSegments(componentLengths)
+        Dim rotatedCompLengths() As CompSegment = CSSharedFunctions.RotateCompSegments(componentLengths)
         Dim returnms As SubMullGroup = MullHelpers.GetSMGFromWindow(common.Windows(0))
 
         partNumber = "MW059"

@@ -1,7 +1,7 @@
 Imports WeltaRia.VSAPKLibrary
 Imports ZALDETIA.Language
 Imports TormeVex
-Imports SharedLibrary.CalcComLengthHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.CalcComLengthHelpers
 
 Partial Public Class BillOfMaterials_Wrapping
     Inherits WeltaRia.VSAPKLibrary

@@ -4,8 +4,7 @@ Imports ZALDETIA.DataAccessInterface
 Imports System.Windows.Forms
 Imports System.Drawing
 Imports System.Math
-Imports WeltaRia.CommonConstants
-
+Imports WeltaRia.PKLibrary.CommonConstants
 Partial Public Class BillOfMaterials_Wrapping
     Inherits WeltaRia.VSAPKLibrary
 #Region "Vinyl Detail Wiki Logic"

@@ -1,8 +1,8 @@
 Imports WeltaRia.VSAPKLibrary
-Imports CSSharedFunctions
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports [Interface]
 Imports ZALDETIA.BusinessLogic
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports ClassLibrary
 Imports DataAccess
 Imports WeltaRia.Interface

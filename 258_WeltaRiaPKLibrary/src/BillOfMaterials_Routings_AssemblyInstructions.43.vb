@@ -1,6 +1,6 @@
 Imports WeltaRia
 
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
     Inherits VSAPKLibrary

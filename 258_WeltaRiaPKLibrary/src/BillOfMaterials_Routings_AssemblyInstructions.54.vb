@@ -1,8 +1,8 @@
 Imports TormeVex
 Imports WeltaRia
 
-Imports SharedLibrary
-Imports SharedLibrary.MullHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary.MullHelpers
 
 Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
     Inherits VSAPKLibrary

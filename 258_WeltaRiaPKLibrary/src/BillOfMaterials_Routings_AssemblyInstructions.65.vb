@@ -1,5 +1,5 @@
 Imports System.Math
-Imports SharedLibrary.Enumerations
+Imports WeltaRia.PKLibrary.SharedLibrary.Enumerations
 Imports DataAccessInterface
 
 Imports WeltaRia

@@ -12,7 +12,7 @@ Imports ZALDETIA.Interface
 Imports WeltaRia
 Imports ZALDETIA.WindowClassLibrary
 
-Imports CSSharedFunctions
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports SubMullFunctions
 Imports PricingFunctions
 

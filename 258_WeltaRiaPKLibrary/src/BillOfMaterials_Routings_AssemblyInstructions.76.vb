@@ -1,8 +1,8 @@
 Imports System.Math
 Imports WeltaRia
-Imports WeltaRia.CommonConstants
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports WeltaRia.Variables
-Imports WeltaRia.CSSharedFunctions
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports TormeVex
 Imports TormeVex.CommonConstants
 

@@ -7,7 +7,6 @@ Imports WeltaRia.Data
 Imports WeltaRia.DataAccessInterface
 Imports PKDatabaseDefines
 Imports WeltaRia
-Imports WeltaRia.PKLibrary.GeneratedScript_Pricing.WindowSetInfo_PB7
 Imports WeltaRia.PKLibrary.NonCS_Pricing
 
 Partial Public Class GeneratedScript_Pricing

@@ -1,5 +1,5 @@
 Partial Public Class GeneratedScript_Pricing
-  Inherits ZALDETIA.Pricing.TimberlineNonCSPricing.NonCS_Pricing
+  Inherits NonCS_Pricing
 
 #Region " Generated Code "
 

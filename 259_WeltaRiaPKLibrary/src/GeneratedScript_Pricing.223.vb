@@ -6,7 +6,7 @@ Imports ZALDETIA.DataAccessObjects
 Imports System.Math
 Imports [Interface]
 Imports ZALDETIA.Services.CalculationServices
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Partial Class GeneratedScript_Pricing
     Inherits NonCS_Pricing
 

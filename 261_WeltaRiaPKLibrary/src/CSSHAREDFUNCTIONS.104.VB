@@ -13,8 +13,6 @@ Imports System.Drawing
 Imports System.Windows.Forms
 Imports System.ComponentModel
 Imports System.Web.Extensions
-Imports Interop.Interop
-
 Partial Public Class CSSharedFunctions
     Inherits VSAPKLibrary
 

@@ -32,7 +32,7 @@ Partial Public Class CSSharedFunctions
     '''                 of the slab window
     ''' 
     ''' Returns     : Offset value as type float - measured in inches
-    Public Shared Function GetSRLockStileOffset(
+    Public Overloads Shared Function GetSRLockStileOffset(
         ByVal oStile As AWindow,
         ByVal bReturnSlabSizePositionOffset As Boolean) As Single
 

@@ -3,7 +3,7 @@ Imports TormeVex
 Imports System.Data.Common
 Imports WeltaRia
 Imports System.Collections.ObjectModel
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports TormeVex.GeneralMath
 
 Partial Public Class CSSharedFunctions

@@ -2,7 +2,7 @@ Imports System.Collections.ObjectModel
 Imports PK2
 Imports PK3
 Imports System.Math
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports WeltaRia.PKLibrary.Currency_Functions
 Imports System.IO
 Imports ZALDETIA.VSADAQLib.DAQSQLFunctions

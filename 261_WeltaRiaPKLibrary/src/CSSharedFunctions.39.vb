@@ -14,8 +14,8 @@ Imports WeltaRia
 Imports WeltaRia.AMath
 Imports WeltaRia.Data
 Imports WeltaRia.Graphics
-Imports WeltaRia.CommonConstants
-Imports WeltaRia.SharedLibrary
+Imports WeltaRia.PKLibrary.CommonConstants
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports WeltaRia.SharedLibrary.CalcComLengthHelpers
 
 Partial Public Class CSSharedFunctions

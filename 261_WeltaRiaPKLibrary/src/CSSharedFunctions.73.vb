@@ -1,6 +1,6 @@
 Imports TormeVex
 Imports ZALDETIA.Structures
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class CSSharedFunctions
     Inherits WeltaRia.VSAPKLibrary

@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports WeltaRia.VSACommonLibrary
 Imports TormeVex
 Imports System.Windows.Forms
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class CSSharedFunctions
     Inherits VSAPKLibrary

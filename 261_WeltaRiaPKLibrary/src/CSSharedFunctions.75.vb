@@ -1,3 +1,4 @@
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports System.Data.SqlClient
 Imports System.Web
 Imports Infragistics.Win.UltraWinGrid

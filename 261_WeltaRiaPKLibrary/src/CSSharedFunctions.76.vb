@@ -1,6 +1,5 @@
 Imports System.Data.SqlClient
-Imports WeltaRia.CommonConstants
-
+Imports WeltaRia.PKLibrary.CommonConstants
 Partial Public Class CSSharedFunctions
     Inherits VSAPKLibrary
 

@@ -10,7 +10,7 @@ Imports WeltaRia.CustomGrid
 Imports WeltaRia.DocumentManagement
 Imports WeltaRia.Paradigm_5_Interface
 Imports WeltaRia
-Imports WeltaRia.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports WeltaRiaVisualDistribution.PVD
 Imports ZALDETIA.CommonComponentsLibrary
 Imports ZALDETIA.Utilities

@@ -16,7 +16,7 @@ Imports System.Security.Cryptography
 Partial Public Class CSSharedFunctions
     Inherits WeltaRia.VSAPKLibrary
 
-  Public Shared Function GetSteelMullInfoForAnchorPlateRecessedAtSill(ByVal oSMG As [Interface].MullHelpers.SubMullGroup) As CSSharedFunctions.MilenixSteelMullInfoForAnchorPlateRecessedAtSill
+  Public Shared Function GetSteelMullInfoForAnchorPlateRecessedAtSill(ByVal oSMG As MullHelpers.SubMullGroup) As CSSharedFunctions.MilenixSteelMullInfoForAnchorPlateRecessedAtSill
     Dim oInfo As New CSSharedFunctions.MilenixSteelMullInfoForAnchorPlateRecessedAtSill
 
     ' If the group is Nothing or has no mulls, an empty info object is returned.

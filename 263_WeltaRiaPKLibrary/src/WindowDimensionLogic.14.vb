@@ -1,8 +1,7 @@
 Imports ZALDETIA.Debug
 Imports WeltaRia
 Imports ZALDETIA.Documents.StiDoc
-Imports WeltaRia.CommonConstants
-
+Imports WeltaRia.PKLibrary.CommonConstants
 Partial Public Class WindowDimensionLogic
     Inherits NonCS_DimensionLogic
 

@@ -1,6 +1,6 @@
 Imports TormeVex
 Imports WeltaRia
-Imports WeltaRia.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Partial Public Class WindowDimensionLogic
     Inherits NonCS_DimensionLogic
     ''' <summary>

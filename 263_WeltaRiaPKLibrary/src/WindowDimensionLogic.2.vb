@@ -1,4 +1,4 @@
-Imports WeltaRia.CommonConstants
+Imports WeltaRia.PKLibrary.CommonConstants
 Partial Public Class WindowDimensionLogic
     Inherits NonCS_DimensionLogic
 

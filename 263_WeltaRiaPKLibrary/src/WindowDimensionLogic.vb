@@ -3,11 +3,11 @@ Imports ZALDETIA.DataLayer
 Imports ZALDETIA.DataLayer.SQL
 Imports ZALDETIA.Language
 Imports WeltaRia
-Imports SharedLibrary.Drawing
-Imports SharedLibrary.General
-Imports SharedLibrary.QnAHelpers
-Imports SharedLibrary.String
-Imports SharedLibrary.SharedFunctions
+Imports WeltaRia.PKLibrary.SharedLibrary.Drawing
+Imports WeltaRia.PKLibrary.SharedLibrary.General
+Imports WeltaRia.PKLibrary.SharedLibrary.QnAHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.String
+Imports WeltaRia.PKLibrary.SharedLibrary.SharedFunctions
 Imports VB = Microsoft.VisualBasic
 
 Partial Public Class WindowDimensionLogic

@@ -14,7 +14,7 @@ Imports CommonLibrary.ReferenceConstants
 Imports CommonLibrary.StringConstants
 
 Imports NonCS_DrawingLogic
-Imports SharedLibrary.CalcComLengthHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.CalcComLengthHelpers
 
 Partial Public Class WindowDrawing
 	Inherits GeneratedScript_Drawing

@@ -4,7 +4,7 @@ Imports Microsoft.VisualBasic
 Imports System
 Imports System.Data.SqlClient
 Imports WeltaRia.VSADataAccess
-Imports WeltaRia.CommonConstants
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports WeltaRia.ASolidUtils
 Imports WeltaRia.CommonVB.Misc
 Imports CSSharedFunctions = WeltaRia.CSSharedFunctions_DLL.Engine

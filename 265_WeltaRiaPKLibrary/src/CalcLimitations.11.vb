@@ -2,7 +2,7 @@ Imports System.Math
 Imports System.Collections.Generic
 Imports WeltaRia.LBLibrary
 Imports WeltaRia.CalculationsLibrary
-Imports MullHelpers
+Imports WeltaRia.PKLibrary.MullHelpers
 
 Partial Public Class CalcLimitations
     Inherits GeneratedScript_CalcLimitations

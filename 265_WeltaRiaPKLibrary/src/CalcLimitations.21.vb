@@ -1,10 +1,9 @@
-Imports WeltaRia.CommonConstants
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports TormeVex
 Imports WeltaRia.CommonConstants.CC
 Imports WeltaRia.CommonConstants.CCPO
 Imports ZALDETIA.DataAccessInterface
-Imports WeltaRia.CSSharedFunctions
-
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Partial Public Class CalcLimitations
     Inherits GeneratedScript_CalcLimitations
 

@@ -1,6 +1,6 @@
 #Region "Imports"
 Imports WeltaRia.Data
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 #End Region
 
 Partial Public Class CalcLimitations

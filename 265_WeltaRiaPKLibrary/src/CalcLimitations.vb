@@ -6,7 +6,7 @@ Imports WeltaRia
 Imports System.Collections.Generic
 Imports System.Linq
 
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Imports ZALDETIA.Interfaces.DataAccess
 

@@ -1,6 +1,7 @@
 Option Strict Off
 Option Explicit On
 
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports WeltaRia.POP.PQ.VIRTUAL30
 Imports WeltaRia.PQ10
 Imports WeltaRia.PopCostCalc

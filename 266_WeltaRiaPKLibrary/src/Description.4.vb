@@ -5,7 +5,7 @@ Imports System.text.regularexpressions
 Imports WeltaRia
 Imports System.Collections.Generic
 Imports TormeVex
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public Class Description
     Inherits NonCS_Description

@@ -9,7 +9,7 @@ Partial Public Class Pricing
 #Region "Paradigm Included Functions"
     ''' <summary>Called in lieu of the normal Paradigm condition logic for all CustomCondition pricing points.
     ''' No Paradigm native condition logic will occur unless base.CustomCondition is called. </summary>
-    Protected Overrides Function CustomCondition(ByVal FunctionName As String, ByVal Params As ParadigmPlus.NonCS_Pricing.CustomPricingConditionParam) As Boolean
+    Protected Overrides Function CustomCondition(ByVal FunctionName As String, ByVal Params As NonCS_Pricing.CustomPricingConditionParam) As Boolean
         'AUTOGEN: Calls the base function if this part was not changed manually
         'START: CUSTOM LOGIC
         Select Case FunctionName
@@ -48,7 +48,7 @@ Partial Public Class Pricing
 
     ''' <summary> Called in lieu of the normal Paradigm value logic for all CustomValue pricing points.
     ''' No Paradigm native value logic will occur unless base.CustomValue is called. </summary>
-    Protected Overrides Function CustomValue(ByVal FunctionName As String, ByVal Params As ParadigmPlus.NonCS_Pricing.CustomPricingValueParam) As Single
+    Protected Overrides Function CustomValue(ByVal FunctionName As String, ByVal Params As NonCS_Pricing.CustomPricingValueParam) As Single
         'AUTOGEN: Calls the base function if this part was not changed manually
         'START: CUSTOM LOGIC
         Dim oWindow As Window = DirectCast(Params.Window, Window)

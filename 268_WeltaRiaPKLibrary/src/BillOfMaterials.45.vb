@@ -9,7 +9,7 @@ Imports ZALDETIA.BaseParadigmPlus.wwwGaldavex.PKLibrary.PKEnumerations
 Imports ZALDETIA.BaseParadigmPlus.wwwGaldavex
 
 Partial Public Class BillOfMaterials
-    Inherits wwwGaldavex.PKLibrary.GeneratedScript_BillOfMaterials
+    Inherits GeneratedScript_BillOfMaterials
     Public Sub AddRunTimeInstructionToWoodPartsAndAssemblies(ByVal oAssembly As MultilevelBom)
         Dim TotalRunTime As Single = 0
         Dim RunTime As Single

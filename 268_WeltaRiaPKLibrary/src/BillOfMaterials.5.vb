@@ -2,7 +2,7 @@ Imports WeltaRia
 Imports TormeVex
 
 Partial Public Class BillOfMaterials
-    Inherits WeltaRia.GeneratedScript_BillOfMaterials
+    Inherits GeneratedScript_BillOfMaterials
 
     Private Function GetMatchingSlabforSashAssembly(ByVal oWindow As AWindow, ByVal oAssembly As CommonLibrary.MultilevelBom) As AWindow
 

@@ -1,5 +1,5 @@
 Imports WeltaRia.Interface
-Imports CSSharedFunctions
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports WeltaRia
 
 Partial Public Class BillOfMaterials

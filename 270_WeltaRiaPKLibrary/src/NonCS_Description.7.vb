@@ -6,7 +6,7 @@ Imports PK3
 Imports PK1
 Imports PKDataNew = PKDataAccess.DataAccess
 Imports PKBASE = PKDataAccess.Base
-Imports PKDataAccess
+Imports WeltaRia.PKLibrary.PKDataAccess
 Imports DataAccessInterface
 
 Partial Public Class NonCS_Description

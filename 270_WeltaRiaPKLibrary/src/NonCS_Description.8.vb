@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Collections.Generic
-Imports PKDataAccess
+Imports WeltaRia.PKLibrary.PKDataAccess
 Imports System.Linq
 
 Partial Public Class NonCS_Description

@@ -7,7 +7,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     /// An arc of a circle, running counter-clockwise from StartAngle to EndAngle (degrees from
     /// the +x axis). (X1,Y1) is its start point and (X2,Y2) its end point.
     /// </summary>
-    public class DrawArc : IDrawItems
+    public class DrawArc : ADrawItems
     {
         public float CenterX;
         public float CenterY;
@@ -61,7 +61,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         public float X2 { get { return CenterX + Radius * (float)Math.Cos(EndAngleRaw * Math.PI / 180); } }
         public float Y2 { get { return CenterY + Radius * (float)Math.Sin(EndAngleRaw * Math.PI / 180); } }
 
-        public RectangleF GetThisPrimeBounds()
+        public override RectangleF GetThisPrimeBounds()
         {
             return new PrimeHelper().GetArcBounds(this);
         }

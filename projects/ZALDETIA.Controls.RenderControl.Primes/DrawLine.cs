@@ -6,7 +6,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     /// <summary>
     /// A straight line from (X1,Y1) to (X2,Y2).
     /// </summary>
-    public class DrawLine : IDrawItems
+    public class DrawLine : ADrawItems
     {
         public float X1;
         public float Y1;
@@ -27,7 +27,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
             this.LineStyle = LineStyle;
         }
 
-        public RectangleF GetThisPrimeBounds()
+        public override RectangleF GetThisPrimeBounds()
         {
             return RectangleF.FromLTRB(Math.Min(X1, X2), Math.Min(Y1, Y2), Math.Max(X1, X2), Math.Max(Y1, Y2));
         }

@@ -5,7 +5,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     /// <summary>
     /// A rectangle with its corner at (X1,Y1).
     /// </summary>
-    public class DrawRectangle : IDrawItems
+    public class DrawRectangle : ADrawItems
     {
         public float X1;
         public float Y1;
@@ -26,7 +26,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
             this.LineStyle = LineStyle;
         }
 
-        public RectangleF GetThisPrimeBounds()
+        public override RectangleF GetThisPrimeBounds()
         {
             return new RectangleF(X1, Y1, Width, Height);
         }

@@ -8,7 +8,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     /// A closed outline made of lines and arcs, filled as Fill says. A region arc starts at
     /// StartAngle and sweeps EndAngle degrees clockwise on screen (y down), as a Graphics arc.
     /// </summary>
-    public class DrawRegion : IDrawItems
+    public class DrawRegion : ADrawItems
     {
         public enum RegionType
         {
@@ -79,7 +79,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
             RegionItems.Add(new RegionItem(RegionType.Arc, arc));
         }
 
-        public RectangleF GetThisPrimeBounds()
+        public override RectangleF GetThisPrimeBounds()
         {
             RectangleF bounds = RectangleF.Empty;
             bool first = true;

@@ -5,7 +5,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     /// <summary>
     /// A text placed at (X,Y) with the given height.
     /// </summary>
-    public class DrawText : IDrawItems
+    public class DrawText : ADrawItems
     {
         public float X;
         public float Y;
@@ -28,7 +28,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
             this.Alignment = Alignment;
         }
 
-        public RectangleF GetThisPrimeBounds()
+        public override RectangleF GetThisPrimeBounds()
         {
             return new RectangleF(X, Y, 0, Height);
         }

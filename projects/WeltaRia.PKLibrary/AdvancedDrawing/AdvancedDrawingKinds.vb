@@ -1,0 +1,77 @@
+' The advanced drawing engine's kinds that no part holds, with the values their callers name.
+
+''' <summary>Which way a recalculation runs through the ADP tree.</summary>
+Public Enum RecalculationDirections
+    Unknown
+    FromParent
+    FromChild
+    FromCurrent
+End Enum
+
+''' <summary>How a cell of an ADP manager takes its size.</summary>
+Public Enum RecalculationMethods
+    Standard
+    FromParent
+    FromChild
+End Enum
+
+''' <summary>How one measurement of an ADP is sized.</summary>
+Public Enum MeasurementSizingMethods
+    NotSpecified
+    Standard
+    Fixed
+    Proportional
+End Enum
+
+''' <summary>The shape metadata list an ADP looks its shapes up in.</summary>
+Public Enum TwoDimensionalShapeMetadataLists
+    NotSpecified
+    RailList
+End Enum
+
+''' <summary>The end of a sliding door's track.</summary>
+Public Enum TrackEndTypes
+    NotSpecified
+    TrackEnd
+    Pocket
+End Enum
+
+''' <summary>How much of its children a parent ADP manages.</summary>
+Public Enum ParentADPTypes
+    Generic
+    FullManagement
+End Enum
+
+''' <summary>Where an ADP reports its dimensions when it draws them.</summary>
+<Flags()>
+Public Enum StandardDimensionReportingLocations
+    None = 0
+    Top = 1
+    Bottom = 2
+    Left = 4
+    Right = 8
+End Enum
+
+''' <summary>How a dimensioning template aligns a component.</summary>
+Public Enum ComponentAlignmentOptions
+    ModifyStartEnd
+End Enum
+
+''' <summary>The point of a component a template measurement is taken from.</summary>
+Public Enum ComponentMeasurementAnchors
+    StartPoint
+    EndPoint
+    MidPoint
+End Enum
+
+''' <summary>The point of a pair of components a template angle is taken at.</summary>
+Public Enum ComponentAnglePairAnchors
+    StartPoint
+    EndPoint
+End Enum
+
+''' <summary>An end of a line.</summary>
+Public Enum LinePointLocation
+    StartPoint
+    EndPoint
+End Enum

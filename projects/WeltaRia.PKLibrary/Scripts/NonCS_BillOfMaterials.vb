@@ -1,0 +1,73 @@
+' The generic bill of materials base of the PK library's generated bill of materials scripts (GeneratedScript_BillOfMaterials), which no
+' part holds: the hooks the configurator calls, each overridden by the generated script or the PK's
+' own class. A custom condition or value the PK does not handle is not met and has no value.
+Public MustInherit Class NonCS_BillOfMaterials
+    Inherits VSAPKLibrary
+
+    ''' <summary>What a custom BOM value is computed for.</summary>
+    Public Class CustomBOMValueParam
+    End Class
+
+    ''' <summary>What a custom BOM value condition is evaluated for.</summary>
+    Public Class CustomBOMValueConditionParam
+    End Class
+
+    ''' <summary>The window whose BOM an exclusion condition is evaluated for.</summary>
+    Public Class CustomWindowBOMExclusionConditionParam
+    End Class
+
+    ''' <summary>The wrapping whose BOM an exclusion condition is evaluated for.</summary>
+    Public Class CustomWrappingBOMExclusionConditionParam
+    End Class
+
+    Protected Overridable Function CustomBOMValue(FunctionName As String, Params As CustomBOMValueParam) As String
+        Return String.Empty
+    End Function
+    Protected Overridable Function CustomCondition(FunctionName As String, Params As CustomBOMValueConditionParam) As Boolean
+        Return False
+    End Function
+    Protected Overridable Function CustomCondition(FunctionName As String, Params As CustomWindowBOMExclusionConditionParam) As Boolean
+        Return False
+    End Function
+    Protected Overridable Function CustomCondition(FunctionName As String, Params As CustomWrappingBOMExclusionConditionParam) As Boolean
+        Return False
+    End Function
+    Public Overridable Sub AssignValueToParts(ByVal SourceWindow As WeltaRia.AWindow)
+    End Sub
+    Public Overridable Sub CSAfterBOMCalculated()
+    End Sub
+    Public Overridable Sub CSAfterCommonBOMCalculated(ByVal common As AVSACommon)
+    End Sub
+    Public Overridable Sub CSAfterWindowBOMCalculated(ByVal window As WeltaRia.AWindow)
+    End Sub
+    Public MustOverride Function CSAssemblyFiltering(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer) As Boolean
+    Public MustOverride Function CSAssemblyInstructionFiltering(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal InstructionID As Integer) As Boolean
+    Public MustOverride Function CSAssemblyPartFiltering(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer) As Boolean
+    Public MustOverride Function CSAssemblyPartInstructionFiltering(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer, ByVal InstructionID As Integer) As Boolean
+    Public MustOverride Function CSAssemblyRoutingCodeFiltering(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal RoutingCodeID As Integer) As Boolean
+    Public MustOverride Function CSMullAssemblyFiltering(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer) As Boolean
+    Public MustOverride Function CSMullAssemblyInstructionFiltering(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal InstructionID As Integer) As Boolean
+    Public MustOverride Function CSMullAssemblyPartFiltering(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As Boolean
+    Public MustOverride Function CSMullAssemblyPartInstructionFiltering(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer, ByVal InstructionID As Integer) As Boolean
+    Public MustOverride Function CSMullAssemblyRoutingCodeFiltering(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal RoutingCodeID As Integer) As Boolean
+    Public MustOverride Function CSWrappingAssemblyFiltering(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer) As Boolean
+    Public MustOverride Function CSWrappingAssemblyInstructionFiltering(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal InstructionID As Integer) As Boolean
+    Public MustOverride Function CSWrappingAssemblyPartFiltering(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As Boolean
+    Public MustOverride Function CSWrappingAssemblyPartInstructionFiltering(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer, ByVal InstructionID As Integer) As Boolean
+    Public MustOverride Function CSWrappingAssemblyRoutingCodeFiltering(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal RoutingCodeID As Integer) As Boolean
+    Public MustOverride Function GetInstructionValue(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal InstructionID As Integer) As String
+    Public MustOverride Function GetInstructionValue(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal InstructionID As Integer) As String
+    Public MustOverride Function GetInstructionValue(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal InstructionID As Integer) As String
+    Public MustOverride Function GetPartIDValue(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+    Public MustOverride Function GetPartIDValue(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+    Public MustOverride Function GetPartIDValue(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+    Public MustOverride Function GetPartInstructionValue(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer, ByVal InstructionID As Integer) As String
+    Public MustOverride Function GetPartInstructionValue(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer, ByVal InstructionID As Integer) As String
+    Public MustOverride Function GetPartInstructionValue(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer, ByVal InstructionID As Integer) As String
+    Public MustOverride Function GetPartValue(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+    Public MustOverride Function GetPartValue(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+    Public MustOverride Function GetPartValue(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+    Public MustOverride Function GetPartWarehouseLocationValue(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+    Public MustOverride Function GetPartWarehouseLocationValue(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+    Public MustOverride Function GetPartWarehouseLocationValue(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+End Class

@@ -1,0 +1,52 @@
+' The generic question filtering base of the PK library's generated question filtering scripts (GeneratedScript_WindowQuestionFiltering), which no
+' part holds: the hooks the configurator calls, each overridden by the generated script or the PK's
+' own class. 
+Public MustInherit Class NonCS_WindowQuestionFiltering
+    Inherits VSAPKLibrary
+
+    ''' <summary>The window a custom question filter condition is evaluated for.</summary>
+    Public Class CustomWindowQuestionFilterConditionParam
+        Public Sub New(ByVal SourceWindow As AWindow)
+            Me.Window = SourceWindow
+        End Sub
+        Public Property Window As AWindow
+    End Class
+
+    ''' <summary>The window a custom question filter action runs on.</summary>
+    Public Class CustomWindowQuestionFilterActionParam
+        Public Sub New(ByVal SourceWindow As AWindow)
+            Me.Window = SourceWindow
+        End Sub
+        Public Property Window As AWindow
+    End Class
+
+    ''' <summary>The window whose grille a custom filter condition is evaluated for.</summary>
+    Public Class CustomGrilleFilterConditionParam
+        Public Sub New(ByVal SourceWindow As AWindow)
+            Me.Window = SourceWindow
+        End Sub
+        Public Property Window As AWindow
+    End Class
+
+    ''' <summary>The grille application a custom question filter condition is evaluated for.</summary>
+    Public Class CustomGrilleAppQuestionFilterConditionParam
+    End Class
+
+    ''' <summary>The wrapping a custom question filter condition is evaluated for.</summary>
+    Public Class CustomWrappingQuestionFilterConditionParam
+    End Class
+
+    ''' <summary>The wrapping a custom question filter action runs on.</summary>
+    Public Class CustomWrappingQuestionFilterActionParam
+    End Class
+
+    Public Overridable Function WindowQuestionSetting(ByVal SourceWindow As AWindow) As Boolean
+        Return True
+    End Function
+    Public Overridable Sub GrilleAppAndPatternFiltering(ByVal SourceWindow As AWindow)
+    End Sub
+    Public Overridable Sub GrilleAppQuestionFiltering(ByVal SourceGA As AGrilleApp)
+    End Sub
+    Public Overridable Sub WindowQuestionFiltering(ByVal SourceWindow As AWindow)
+    End Sub
+End Class
