@@ -1782,7 +1782,7 @@ Public MustInherit Class AADPGridManager
     ''' <summary>Draws the ADP layers.</summary>
     ''' <param name="oALLayers">[in/out] All the drawing layers for the window.</param>
     ''' <returns>An array list containing drawing commands required to draw component.</returns>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         ' A new list holding the base layers is returned, so adding to the result leaves the
         ' base list unchanged.
         Return New ArrayList(MyBase.DrawMeLayers(oALLayers))

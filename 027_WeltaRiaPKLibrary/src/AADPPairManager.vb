@@ -275,7 +275,7 @@ Public Class TestADPPairManager
     ''' <summary>
     ''' Primary layers come before paired layers.
     ''' </summary>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Dim Result As New ArrayList()
 
         Result.AddRange(PrimaryADP.DrawMeLayers(oALLayers))

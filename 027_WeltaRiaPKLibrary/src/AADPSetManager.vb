@@ -334,7 +334,7 @@ Public MustInherit Class AADPSetManager
             OnSyncToWindowRequestedFromRecalculation(RecalculationSource, LastRecalculationSource, RecalculationDirection)
         End If
     End Sub
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Dim oALReturnLayers As New ArrayList(MyBase.DrawMeLayers(oALLayers))
 
         ' Cells are drawn after the manager's own layers, in position order.

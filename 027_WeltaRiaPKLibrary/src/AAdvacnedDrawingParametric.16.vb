@@ -414,7 +414,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
     ''' AddReportingLayers is set, then adorners, then drawing details. The list is empty when
     ''' ValidForDrawing fails.
     ''' </summary>
-    Public Overridable Function DrawMeLayers(ByRef oALLayers As ArrayList) As ArrayList
+    Public Overridable Function DrawMeLayers(Optional ByRef oALLayers As ArrayList = Nothing) As ArrayList
         Dim Layers As New ArrayList
 
         If ValidForDrawing() Then

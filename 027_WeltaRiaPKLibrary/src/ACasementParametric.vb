@@ -281,7 +281,7 @@ Public MustInherit Class ACasementParametric
     ''' <param name="oALLayers">Arraylist of the current layers</param>
     ''' <returns>Prime array of the layers</returns>
     ''' <remarks></remarks>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
 
         'base off the original layers
         Dim returnArray As New ArrayList(MyBase.DrawMeLayers(oALLayers))

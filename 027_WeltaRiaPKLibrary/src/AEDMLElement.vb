@@ -198,7 +198,7 @@ Public MustInherit Class AEDMLElement
     ''' Own layers come from the base first, and each child's layers are appended after them.
     ''' The same oALLayers is passed to every child.
     ''' </summary>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
 
         'default implementation: if reduced model is set,
         'call DrawMeLayers for all children

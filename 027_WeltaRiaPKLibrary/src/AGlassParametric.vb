@@ -528,7 +528,7 @@ Public MustInherit Class AGlassParametric
     ''' <summary>
     ''' Draws the DLO
     ''' </summary>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As ArrayList
 
         Dim oAL As New ArrayList(MyBase.DrawMeLayers(oALLayers))
 

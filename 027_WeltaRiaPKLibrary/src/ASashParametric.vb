@@ -107,7 +107,7 @@ Public MustInherit Class ASashParametric
 
     End Sub
 
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As ArrayList
         Dim oAL As New ArrayList(MyBase.DrawMeLayers(oALLayers))
 
         ' The glass is drawn only when DrawChildrenParametrics is True.

@@ -72,6 +72,18 @@ Public Enum AdvancedDrawingParametricTypes
     SnRSpecialPanel
     SnRIntermediateRail
     SnRIntermediateStile
+    GarageDoor
+    GarageDoorPanel
+    GarageDoorSection
+    Mantons
+    Panel
+    Rail
+    SashPocket
+    Slab
+    SlabGroup
+    Stile
+    StileAndRailDoor
+    Traverse
 End Enum
 Public Enum ADPDrawingTypes
     Standard

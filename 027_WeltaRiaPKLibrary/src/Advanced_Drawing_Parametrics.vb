@@ -92,7 +92,7 @@ Public Class SpecialConfigurationParametric
     ''' Own layers come first, then each child's layers in list order. The same layer list is
     ''' passed ByRef to every call.
     ''' </summary>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Dim ALReturn As New System.Collections.ArrayList
         ALReturn.AddRange(MyBase.DrawMeLayers(oALLayers))
         For Each ChildParametric As AAdvacnedDrawingParametric In Me.ChildParametrics
@@ -267,7 +267,7 @@ Public Class ContainerParametric
 #End Region
 
 #Region " Methods "
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Dim ALReturn As New System.Collections.ArrayList
         If Me.DrawContainer Then
             ALReturn.AddRange(MyBase.DrawMeLayers(oALLayers))
@@ -484,7 +484,7 @@ Public Class StandardFrameParametric
     ''' <summary>
     ''' The inside component receives Nothing for the layer list, unlike the frame's own call.
     ''' </summary>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Dim ALReturn As System.Collections.ArrayList = MyBase.DrawMeLayers(oALLayers)
 
         If Not IsNothing(oInsideFrameComponent) AndAlso oInsideFrameComponent.ValidForDrawing Then
@@ -571,7 +571,7 @@ Public Class StandardSashParametric
     Public Overrides Function ValidForDrawing() As Boolean
         Return MyBase.ValidForDrawing()
     End Function
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Return MyBase.DrawMeLayers(oALLayers)
     End Function
 #End Region
@@ -617,7 +617,7 @@ Public Class StandardSlabParametric
     Public Overrides Function ValidForDrawing() As Boolean
         Return MyBase.ValidForDrawing()
     End Function
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Return MyBase.DrawMeLayers(oALLayers)
     End Function
 #End Region

@@ -170,6 +170,68 @@ Public Enum ExtendedShapes
   ''' with it.
   ''' </summary>
   ArchDefRectOutArchDefRectIn = 15001
+  ArchSillCut
+  Blank
+  Chevron
+  Circle
+  Custom
+  CustomGeometric
+  CustomRadius
+  DoubleRadDblArch
+  DoubleRadInvArch
+  DoubleRadInvVert
+  DoubleRadVert
+  Ellipse
+  ExtendedRadius
+  EyebrowNoLegs
+  Gable
+  GeneralShapeParametric
+  Gothic
+  GothicNoLegs
+  GSEllipse
+  GSEllipseLegs
+  GsHalfCircleNoLegs
+  GSQuarterCircleHorizontal
+  GSQuarterCircleVertical
+  HalfCircle
+  HalfEllipse
+  IsoTriangle
+  LeftPentagon
+  LeftRake
+  NarrowStory
+  None
+  NURB
+  Oval
+  Parallelogram
+  Pentagon
+  Pentoid
+  Polygon
+  QuarterCircle
+  QuarterSegment
+  QuarterSegmentNoLegs
+  RadiusBoth
+  RadiusCorners
+  RadiusLeftAndRight
+  RectAngledSillCuts
+  RectangleHead
+  RectangleSidelite
+  RectangleTransom
+  RectangleTriangle
+  RectArch
+  RightPentagon
+  RightRake
+  Segment
+  SegmentNoLegs
+  Shape_None
+  Square
+  ssPitchedParallelogram
+  ssUser
+  Trapezoid
+  Trapezon
+  Triangle
+  Tudor
+  Unknown
+  VertRectArch
 
 End Enum
 
@@ -211,6 +273,10 @@ Public Enum ComponentLocations
   RightHead
   LeftSill
   RightSill
+  Left
+  OSMHeight
+  Right
+  SubUnitLeftWidth
 End Enum
 ''' <summary>
 ''' This enumeration contains a list of preset rectangle sizes.
@@ -244,6 +310,12 @@ Public Enum ComponentTypes
   Radius
   Text
   Region
+  Arc
+  Circle
+  Ellipse
+  eRadiusComponent
+  Solid
+  Spiral
 End Enum
 Public Enum CappingOptions
   Standard

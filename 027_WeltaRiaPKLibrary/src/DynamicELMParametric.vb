@@ -298,7 +298,7 @@ Public Class DynamicELMParametric
     End Function
 
 
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
 
         Dim arPrimeList As New System.Collections.ArrayList
         Dim oDyanamicELMTranslated As DynamicELMParametric

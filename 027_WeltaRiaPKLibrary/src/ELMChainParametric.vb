@@ -145,7 +145,7 @@ Public Class ELMChainParametric
     ''' Returns an empty list when any item is invalid. Dimension reports are added after all item
     ''' layers.
     ''' </summary>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Dim oALReturnLayers As New ArrayList
 
         If ValidForDrawing() = True Then

@@ -167,7 +167,7 @@ Public Class GarageDoorParametric
 
     End Sub
 
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         ' Copying into a new ArrayList leaves the list returned by the base untouched. Panel
         ' layers follow the door's own layers.
         Dim oMyLayers As New System.Collections.ArrayList(MyBase.DrawMeLayers(oALLayers))

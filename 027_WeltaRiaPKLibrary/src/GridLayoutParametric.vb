@@ -483,7 +483,7 @@ Public Class GridLayoutParametric
     ''' </summary>
     ''' <param name="oALLayers">Collection of layers already drawn</param>
     ''' <returns>Collection of layers including the ones already drawn and those drawn in this pass</returns>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As ArrayList) As ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As ArrayList = Nothing) As ArrayList
         Dim oTempLayers As New ArrayList
         ' The base layers come first, so the grid items are drawn over them.
         oTempLayers.AddRange(MyBase.DrawMeLayers(oALLayers))

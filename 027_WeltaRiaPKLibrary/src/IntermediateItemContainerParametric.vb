@@ -423,7 +423,7 @@ Public Class IntermediateItemContainerParametric
     ''' Items are added before intermediates, so intermediates come later in the returned list.
     ''' Children that are not valid for drawing are skipped.
     ''' </summary>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Dim oArrayList As ArrayList
         oArrayList = New ArrayList()
         oArrayList.AddRange(MyBase.DrawMeLayers(oALLayers))

@@ -635,7 +635,7 @@ Public Class SnRConfigurationPanelParametric
 
     End Sub
 
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As ArrayList) As ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As ArrayList = Nothing) As ArrayList
 
         Dim oALReturnLayers As New ArrayList
 

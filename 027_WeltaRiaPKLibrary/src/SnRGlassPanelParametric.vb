@@ -133,7 +133,7 @@ Public Class SnRGlassPanelParametric
     ''' Draws the glass, then the DLO, then the beading outlines, regenerated from the current spec
     ''' with the same mode rules as Recalculate.
     ''' </summary>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Dim oLayers As New ArrayList
 
         If oGlassDetail.ValidForDrawing = True Then oLayers.AddRange(oGlassDetail.DrawMeLayers(oALLayers)) 'put recursive draw me without the border of the top level item in the function

@@ -122,7 +122,7 @@ Public Class SnRIntermediateRailParametric
     ''' </summary>
     ''' <returns>Returns an ArrayList of ComponentLayer objects.</returns>
     ''' <remarks></remarks>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         ' The rail's own layers come first, then each insert's layers in dictionary order.
         Dim oAL As New ArrayList(MyBase.DrawMeLayers(oALLayers))
 

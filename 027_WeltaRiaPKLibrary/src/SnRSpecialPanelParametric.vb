@@ -142,7 +142,7 @@ Public Class SnRSpecialPanelParametric
     ''' </summary>
     ''' <returns>Returns an ArrayList of ComponentLayer objects.</returns>
     ''' <remarks></remarks>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Dim oAL As New ArrayList
 
         ' Only the inside configuration's layers are returned; no base panel layers are added

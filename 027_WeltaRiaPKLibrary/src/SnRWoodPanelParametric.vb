@@ -53,7 +53,7 @@ Public Class SnRWoodPanelParametric
         Me.OnRecalculated(RecalculationSource, LastRecalculationSource, RecalculationDirection) 'indicate we have recalculated
 
     End Sub
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Dim oLayers As New System.Collections.ArrayList
 
         If oWoodDetail.ValidForDrawing = True Then oLayers.AddRange(oWoodDetail.DrawMeLayers(oALLayers)) 'put recursive draw me without the border of the top level item in the function

@@ -72,7 +72,7 @@ Public Class StandardGlassParametric
     ''' The daylight opening's layers go after the glass's own, and the opening is drawn without
     ''' the caller's layer list. A missing or undrawable opening is skipped.
     ''' </summary>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Dim oArrayList As ArrayList = MyBase.DrawMeLayers(oALLayers)
         If Not IsNothing(oDLOComponent) Then
             If oDLOComponent.ValidForDrawing() Then oArrayList.AddRange(oDLOComponent.DrawMeLayers(Nothing))

@@ -275,7 +275,7 @@ Public Class StileAndRailDoor
 
 #Region "Drawing"
 
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
 
         Dim result As New ArrayList
 

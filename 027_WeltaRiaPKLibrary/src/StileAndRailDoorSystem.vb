@@ -468,7 +468,7 @@ Public Class StileAndRailDoorSystem
     ''' Only the doors' layers are collected, and the continuous rails add none here. A new list
     ''' is built on each call.
     ''' </summary>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         DrawMeLayers = New System.Collections.ArrayList
 
         'only do it if it's suppose to be drawn

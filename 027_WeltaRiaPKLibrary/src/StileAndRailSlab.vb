@@ -835,7 +835,7 @@ Public Class StileAndRailSlab
     ''' Members are drawn only when DrawChildrenParametrics is set, and each is skipped when
     ''' missing or not ValidForDrawing. Order is stiles, rails, panel, then generated members.
     ''' </summary>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As ArrayList) As ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As ArrayList = Nothing) As ArrayList
         Dim oAl As New ArrayList
         oAl.AddRange(MyBase.DrawMeLayers(oALLayers))
         If Me.DrawChildrenParametrics Then

@@ -200,6 +200,10 @@ Public Class SlidingOperationAdorner : Inherits AOperationAdorner
         Right
         Up
         Down
+        nodirection
+        None
+        toleft
+        toright
     End Enum
 
 #End Region

@@ -514,7 +514,7 @@ Public Class WindowGroupADPGroupManager
 
     End Sub
 
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         ' Base layers come first, then wrappers in dictionary order. The base result is copied
         ' into a new list before wrappers are added.
         Dim aList As New ArrayList(MyBase.DrawMeLayers(oALLayers))

@@ -208,6 +208,33 @@ Public Class CommonConstants
         Full_Flush = 320
         Full_FlushOr516 = 330
         Full_Defined = 340
+        ContainsKey
+        Extended1316
+        Extended1_1116
+        Extended1_316
+        Flush
+        Full
+        FullJamb
+        FullJambFlush
+        FullJambToFullDepth
+        FullJambUndetermined
+        FullJambUpperHorizOnly
+        MullJamb
+        MullSpacerExteriorResponsibility
+        MullSpecialtyExteriorResponsibility
+        NoCasing
+        NoCasingComplementary
+        NoCasingTopOnly
+        None
+        NotApplicable
+        Reveal516
+        Reveal516Wide
+        Standard1316
+        Standard916
+        StandardJamb
+        StandardJambMatched
+        SteelKneeWallResponsibility
+        YES_AtAllAvailableLocations
     End Enum
 
 #End Region
@@ -314,6 +341,76 @@ Public Class CommonConstants
         API_MilenixReportsWCF_Password
         API_MilenixReportsWCF_Environment
         InfoLinkURL = 100
+        ActivePKVersionSetting
+        CompanyName
+        Milenix_SP_Inventory_WarehousePicklist_List
+        Milenix_SP_Inventory_WarehousePicklist_Tbl
+        Milenix_SP_Inventory_WarehousePicklist_View
+        Milenix_SP_WoodParts_Profiles_List
+        Milenix_SP_WoodParts_Profiles_Tbl
+        Milenix_SP_WoodParts_Profiles_View
+        Milenix_SP_WoodParts_ProfilesJTS_List
+        Milenix_SP_WoodParts_ProfilesJTS_Tbl
+        Milenix_SP_WoodParts_ProfilesJTS_View
+        Milenix_SP_WoodParts_RadiusTemp_List
+        Milenix_SP_WoodParts_RadiusTemp_Tbl
+        Milenix_SP_WoodParts_RadiusTemp_View
+        MilenixAPIBaseURL_FENMEROWebCP
+        MilenixAPIBaseURL_FENMEROWebCP_Custom
+        MilenixAPIBaseURL_MilenixReportsWCF
+        MilenixAPIBaseURL_MilenixWCFService
+        MilenixAPIEnvironment_FENMEROWebCP
+        MilenixAPIEnvironment_FENMEROWebCP_Custom
+        MilenixAPIEnvironment_MilenixReportsWCF
+        MilenixAPIEnvironment_MilenixWCFService
+        MilenixAPIGrantType_FENMEROWebCP
+        MilenixAPIGrantType_FENMEROWebCP_Custom
+        MilenixAPIGrantType_MilenixReportsWCF
+        MilenixAPIGrantType_MilenixWCFService
+        MilenixAPIPassword_FENMEROWebCP
+        MilenixAPIPassword_FENMEROWebCP_Custom
+        MilenixAPIPassword_MilenixReportsWCF
+        MilenixAPIPassword_MilenixWCFService
+        MilenixAPISystemKey_FENMEROWebCP
+        MilenixAPISystemKey_FENMEROWebCP_Custom
+        MilenixAPISystemKey_MilenixReportsWCF
+        MilenixAPISystemKey_MilenixWCFService
+        MilenixAPITokenURL_FENMEROWebCP
+        MilenixAPITokenURL_FENMEROWebCP_Custom
+        MilenixAPITokenURL_MilenixReportsWCF
+        MilenixAPITokenURL_MilenixWCFService
+        MilenixAPIUserID_FENMEROWebCP
+        MilenixAPIUserID_FENMEROWebCP_Custom
+        MilenixAPIUserID_MilenixReportsWCF
+        MilenixAPIUserID_MilenixWCFService
+        MilenixDashboardBaseURL
+        MilenixPKMode
+        Mode
+        PKVersion
+        ProductLine
+        Server
+        SharepointWSDM
+        SharepointWSPW
+        SharepointWSUN
+        VARIANT_PROGRAM
+        VSA_VA_CutstockTemplateInstructionsSharePoint
+        VSA_VA_CutstockTemplateInstructionsSharePointSite
+        VSA_VA_CutstockTemplatePartsSharePoint
+        VSA_VA_CutstockTemplatePartsSharePointSite
+        VSA_VA_FieldsToIgnoreForCutstockTemplateInstructions
+        VSA_VA_FieldsToIgnoreForCutstockTemplateParts
+        VSA_VA_FieldsToIgnoreForFinishedPartTemplates
+        VSA_VA_FieldsToIgnoreForMilenixExtrusionMillParts
+        VSA_VA_FieldsToIgnoreForMilenixExtrusionTemplates
+        VSA_VA_FieldsToIgnoreForSpecialOrderHardware
+        VSA_VA_FinishedPartTemplatesSharePoint
+        VSA_VA_MilenixExtrusionMillPartsSharePoint
+        VSA_VA_MilenixExtrusionMillPartsSharePointSite
+        VSA_VA_MilenixExtrusionTemplatesSharePoint
+        VSA_VA_MilenixExtrusionTemplatesSharePointSite
+        VSA_VA_SharePointSite
+        VSA_VA_SpecialOrderHardwareSharePoint
+        VSA_VA_SpecialOrderHardwareSharePointSite
     End Enum
 
     ''' <summary>
@@ -1220,7 +1317,7 @@ Public Class CommonConstants
     ''' not be Nothing, because Dictionary keys cannot be null. VB string '=' treats Nothing and
     ''' "" as equal, so those attribute values share one entry.
     ''' </summary>
-    Public Shared Function PK_LookupAttribute(ByVal oWindow As AWindow, ByVal Group As String, ByVal Attr1 As String, ByVal Attr2 As String, ByVal Attr3 As String) As String
+    Public Shared Function PK_LookupAttribute(ByVal oWindow As AWindow, ByVal Group As String, ByVal Attr1 As String, Optional ByVal Attr2 As String = "", Optional ByVal Attr3 As String = "") As String
         Dim oDictionary As Dictionary(Of String, List(Of LimitationLookups))
         ' Whatever is stored under this key must be this dictionary type, or the implicit
         ' conversion fails.
@@ -1344,6 +1441,9 @@ Public Class CommonConstants
     Public Enum MilenixLeadTimeTypes
         BaseLeadTime = 1
         OptionLeadTime = 2
+        BASETIME
+        Group
+        Unit
     End Enum
 #End Region
 
@@ -1357,6 +1457,14 @@ Public Class CommonConstants
 
         Shop_Code = 10
         ProductionLine = 15
+        FullCallout
+        Material
+        SashSize
+        Series
+        SlidingDoor
+        TransomConfigurationType
+        TransomType
+        Type
     End Enum
 
     Public Enum MilenixTransomInfo_Part

@@ -397,12 +397,12 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
                         If QWinScreenType54Lock.CurrentAnswerBackendName = VSACommon.VSA_QuestionAnswer_WindowHardware_Yes Then
                             If Not LockHeight.Answers(VSACommon.VSA_QuestionAnswer_LockHeight_Inch54) Is Nothing Then
                                 LockHeight.CurrentAnswer = LockHeight.Answers(VSACommon.VSA_QuestionAnswer_LockHeight_Inch54)
-                                LockHeight.AnsweredBy = WeltaRia.AnsweredBy.User
+                                LockHeight.AnsweredBy = AnsweredBy.User
                             End If
                         ElseIf QWinScreenType54Lock.CurrentAnswerBackendName = VSACommon.VSA_QuestionAnswer_WindowHardware_No Then
                             If Not LockHeight.Answers(VSACommon.VSA_QuestionAnswer_LockHeight_Standard) Is Nothing Then
                                 LockHeight.CurrentAnswer = LockHeight.Answers(VSACommon.VSA_QuestionAnswer_LockHeight_Standard)
-                                LockHeight.AnsweredBy = WeltaRia.AnsweredBy.User
+                                LockHeight.AnsweredBy = AnsweredBy.User
                             End If
                         End If
                     End If
@@ -425,17 +425,17 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
                             If QWinScreenTypeHL.CurrentAnswerBackendName = VSACommon.VSA_QuestionAnswer_HandleLocation_39_1_2 Then
                                 If Not LockHeight.Answers(VSACommon.VSA_QuestionAnswer_LockHeight_39_1_2) Is Nothing Then
                                     LockHeight.CurrentAnswer = LockHeight.Answers(VSACommon.VSA_QuestionAnswer_LockHeight_39_1_2)
-                                    LockHeight.AnsweredBy = WeltaRia.AnsweredBy.User
+                                    LockHeight.AnsweredBy = AnsweredBy.User
                                 End If
                             ElseIf QWinScreenTypeHL.CurrentAnswerBackendName = VSACommon.VSA_QuestionAnswer_HandleLocation_28_1_2 Then
                                 If Not LockHeight.Answers(VSACommon.VSA_QuestionAnswer_LockHeight_28_1_2) Is Nothing Then
                                     LockHeight.CurrentAnswer = LockHeight.Answers(VSACommon.VSA_QuestionAnswer_LockHeight_28_1_2)
-                                    LockHeight.AnsweredBy = WeltaRia.AnsweredBy.User
+                                    LockHeight.AnsweredBy = AnsweredBy.User
                                 End If
                             ElseIf QWinScreenTypeHL.CurrentAnswerBackendName = VSACommon.VSA_QuestionAnswer_HandleLocation_16 Then
                                 If Not LockHeight.Answers(VSACommon.VSA_QuestionAnswer_LockHeight_Inch16) Is Nothing Then
                                     LockHeight.CurrentAnswer = LockHeight.Answers(VSACommon.VSA_QuestionAnswer_LockHeight_Inch16)
-                                    LockHeight.AnsweredBy = WeltaRia.AnsweredBy.User
+                                    LockHeight.AnsweredBy = AnsweredBy.User
                                 End If
                             End If
                         End If

@@ -527,7 +527,7 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
                         End If
                     End If
                 End If
-                HingeColor.AnsweredBy = WeltaRia.AnsweredBy.Rules_Engine
+                HingeColor.AnsweredBy = AnsweredBy.Rules_Engine
             End If
         End If
 

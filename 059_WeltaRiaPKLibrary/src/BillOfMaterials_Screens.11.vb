@@ -11,7 +11,7 @@ Partial Public Class BillOfMaterials_Screens
 
 #Region "Utility Functions"
 
-    Private Sub CreatePartByLookup(ByVal oAssembly As MultilevelBom, ByVal strPartClass As String, ByVal strFamilyID As String, ByVal strPartID As String, ByVal strPartDescription As String, ByVal sPartValue As Single, ByVal strColor As String, ByVal strPartType As String, ByVal strProductSequence As String, ByRef oInstructionList As MultilevelBomInstructionList, ByVal oCustomQuestionList As QuestionList)
+    Private Sub CreatePartByLookup(ByVal oAssembly As MultilevelBom, ByVal strPartClass As String, ByVal strFamilyID As String, ByVal strPartID As String, ByVal strPartDescription As String, ByVal sPartValue As Single, Optional ByVal strColor As String = "", Optional ByVal strPartType As String = "", Optional ByVal strProductSequence As String = "", Optional ByRef oInstructionList As MultilevelBomInstructionList = Nothing, Optional ByVal oCustomQuestionList As QuestionList = Nothing)
         LibraryObject.RunPKLibraryClassFunction(1025, "BillOfMaterials_Hardware_Misc", "CreatePartByLookup", New Object() {oAssembly, strPartClass, strFamilyID, strPartID, strPartDescription, sPartValue, strColor, strPartType, strProductSequence, oInstructionList, oCustomQuestionList})
     End Sub
 

@@ -1107,7 +1107,7 @@ Public Class CSSharedFunctions
     ''' process, and nothing in this class clears it; a changed attribute table is not seen until
     ''' the array is reset. Empty results are cached as well.
     ''' </summary>
-    Public Shared Function PK_LookupAttribute(ByVal oWindow As WeltaRia.Window, ByVal Group As String, ByVal Attr1 As String, ByVal Attr2 As String, ByVal Attr3 As String) As String
+    Public Shared Function PK_LookupAttribute(ByVal oWindow As WeltaRia.Window, ByVal Group As String, ByVal Attr1 As String, Optional ByVal Attr2 As String = "", Optional ByVal Attr3 As String = "") As String
         Dim i As Integer
         Dim t As String
 

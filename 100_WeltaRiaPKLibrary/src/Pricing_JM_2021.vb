@@ -19,7 +19,7 @@ Public Class Pricing_JM_2021
     ''' This is the entry point by function name. It sets FunctionFound only for a known name with a
     ''' window; otherwise it returns 0 and leaves FunctionFound as it was passed.
     ''' </summary>
-    Public Function CustomValue(ByVal FunctionName As String, ByVal oCommon As VSACommon, ByVal oWindow As Window, ByRef FunctionFound As Boolean) As Single
+    Public Function CustomValue(ByVal FunctionName As String, ByVal oCommon As VSACommon, ByVal oWindow As Window, Optional ByRef FunctionFound As Boolean = False) As Single
 
         Select Case FunctionName
             Case "GetInteriorDoorPanel"

@@ -37,4 +37,38 @@ Public Enum Orientation
     LeftStepHead
     RightStepHead
     OctagonHead
+    Bottom
+    BottomSide
+    CurvePC
+    Custom
+    D
+    Diagonal
+    Down
+    Horizontal
+    Horz
+    L
+    Left
+    Left_Jamb
+    LeftDoubleSashHead
+    LeftHead
+    LeftJamb
+    Leg
+    LinePC
+    NotSet
+    NotSpecified
+    R
+    Radius
+    Right
+    Right_Jamb
+    RightDoubleSashHead
+    RightHead
+    RightJamb
+    RightLeg
+    Side2
+    Top
+    TopSide
+    U
+    Undefined
+    Up
+    Vertical
 End Enum

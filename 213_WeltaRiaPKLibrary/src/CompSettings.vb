@@ -53,4 +53,25 @@ Public Enum ConstructionType
     LapSillThrough = 1
     LapHeadThrough = 2
     LapSideThrough = 3
+    Answers
+    BladeFinger
+    Butt
+    CutWidthPlus
+    HalfLap
+    HeadDown
+    LapHead
+    LapHT
+    LapSide
+    LapSill
+    LapST
+    LapTT
+    NotSet
+    PHD_Rect
+    SillDown
+    Slotted
+    Socket
+    Standard
+    Through
+    TransparentCut
+    Visible
 End Enum

@@ -7,4 +7,11 @@ Public Enum GeneralShapeTypes
     Polygon
     Radius
     Special
+    Arch
+    Segment
+    SpecialShape
+    Trapezoid
+    TRP
+    Unknown
+    VINYL
 End Enum

@@ -4,4 +4,10 @@
 Public Enum KeepGrowOptions
     KeepSize = 0
     GrowSize = 1
+    KeepGrow
+    KeepGrowChecked
+    KeepGrowHeight
+    KeepGrowUnchecked
+    KeepNoGrow
+    KeepOpenings
 End Enum

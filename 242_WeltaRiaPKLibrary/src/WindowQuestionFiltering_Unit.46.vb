@@ -3,7 +3,7 @@ Imports WeltaRia.VSAPKLibrary
 Imports ZALDETIA.WindowClassLibrary
 Imports TormeVex.RoutedDataObject
 Imports SharedFunctions = WeltaRia.VSAPKLibrary.CSSharedFunctions
-Imports CSSD = WeltaRia.VSAPKLibrary.CSSharedFunctions.ComponentSwitches
+Imports CSSD = CSSharedFunctions.ComponentSwitches
 Imports CC = WeltaRia.VSAPKLibrary.CommonConstants
 Imports TormeVex
 
@@ -78,9 +78,9 @@ Partial Public Class WindowQuestionFiltering_Unit
         RightStileValue = GetQuestionCurrentBackEndValue(SashList(0), "Unit", "Specify Right Stile")
         BottomRail12Value = GetQuestionCurrentBackEndValue(SashList(0), "Unit", "Specify Bottom Rail")
 
-        IsSliderDoor = SharedFunctions.CC_IsSlidingDoor(SourceWindow)
-        IsMultiSlide = SharedFunctions.CC_IsMultiSlide(SourceWindow)
-        IsSwingingDoorTransom = SharedFunctions.CC_IsSwingingDoorTransom(SourceWindow)
+        IsSliderDoor = CSSharedFunctions.CC_IsSlidingDoor(SourceWindow)
+        IsMultiSlide = CSSharedFunctions.CC_IsMultiSlide(SourceWindow)
+        IsSwingingDoorTransom = CSSharedFunctions.CC_IsSwingingDoorTransom(SourceWindow)
         ShowCustomCS = False
 
 
@@ -91,7 +91,7 @@ Partial Public Class WindowQuestionFiltering_Unit
             If ShowCustomCS Then 'Defect #12269: This should only apply if the Unit is a Slider or Multi-Slide Door.
                 ' Internal users see the approval question and fill in the approval trail.
                 ' Others only see the approver and notes, both locked, once approval is Yes.
-                If SharedFunctions.CC_IsInternal(SourceWindow) Then
+                If CSSharedFunctions.CC_IsInternal(SourceWindow) Then
                     CustomStileRailApproval.Visible = True
                     CustomStileRailApprovalValue = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Custom Stile/Rail Approval")
 
@@ -282,7 +282,7 @@ Partial Public Class WindowQuestionFiltering_Unit
 
         If PanelStyleValue.Contains("Custom") Then
             CustomPanelStyle.Visible = True
-            If SharedFunctions.CC_IsInternal(SourceWindow) Then
+            If CSSharedFunctions.CC_IsInternal(SourceWindow) Then
                 CustomPanelStyleApproval.Visible = True
                 CustomPanelStyleApprovalValue = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Custom Panel Style Approval")
 
@@ -351,13 +351,13 @@ Partial Public Class WindowQuestionFiltering_Unit
                                 ByRef SashStyle As ParadigmPlus.Question)
         If SashStyle Is Nothing Then Exit Sub
 
-        Dim Is4500Fixed As Boolean = SharedFunctions.CC_Is4500Fixed(CType(SourceWindow, Window))
-        Dim IsTiltTurn As Boolean = SharedFunctions.CC_IsTiltTurn(CType(SourceWindow, Window))
-        Dim IsTiltSlideDoor As Boolean = SharedFunctions.CC_IsTiltSlideDoor(CType(SourceWindow, Window))
-        Dim IsExteriorDoor As Boolean = SharedFunctions.CC_IsExteriorDoor(CType(SourceWindow, Window))
-        Dim IsTeutonicEntranceDoor As Boolean = SharedFunctions.CC_IsTeutonicEntranceDoor(CType(SourceWindow, Window))
-        Dim ISSlidingDoor As Boolean = SharedFunctions.CC_IsSlidingDoor(CType(SourceWindow, Window))
-        Dim ISSlidingDoorTransom As Boolean = SharedFunctions.CC_IsSlidingDoorTransom(CType(SourceWindow, Window))
+        Dim Is4500Fixed As Boolean = CSSharedFunctions.CC_Is4500Fixed(CType(SourceWindow, Window))
+        Dim IsTiltTurn As Boolean = CSSharedFunctions.CC_IsTiltTurn(CType(SourceWindow, Window))
+        Dim IsTiltSlideDoor As Boolean = CSSharedFunctions.CC_IsTiltSlideDoor(CType(SourceWindow, Window))
+        Dim IsExteriorDoor As Boolean = CSSharedFunctions.CC_IsExteriorDoor(CType(SourceWindow, Window))
+        Dim IsTeutonicEntranceDoor As Boolean = CSSharedFunctions.CC_IsTeutonicEntranceDoor(CType(SourceWindow, Window))
+        Dim ISSlidingDoor As Boolean = CSSharedFunctions.CC_IsSlidingDoor(CType(SourceWindow, Window))
+        Dim ISSlidingDoorTransom As Boolean = CSSharedFunctions.CC_IsSlidingDoorTransom(CType(SourceWindow, Window))
 
         'get unit type
         Dim UnitTypeValue As String = GetQuestionCurrentBackEndValue(CType(SourceWindow, AWindow), "Unit", "Unit Type")
@@ -436,15 +436,15 @@ Partial Public Class WindowQuestionFiltering_Unit
                                 ByRef BottomRail12 As ParadigmPlus.Question)
         If BottomRail12 Is Nothing Then Exit Sub
 
-        Dim Is4500 As Boolean = SharedFunctions.CC_Is4500(CType(SourceWindow, Window))
-        Dim IsExteriorDoor As Boolean = SharedFunctions.CC_IsExteriorDoor(CType(SourceWindow, Window))
-        Dim IsTeutonicEntranceDoor As Boolean = SharedFunctions.CC_IsTeutonicEntranceDoor(CType(SourceWindow, Window))
+        Dim Is4500 As Boolean = CSSharedFunctions.CC_Is4500(CType(SourceWindow, Window))
+        Dim IsExteriorDoor As Boolean = CSSharedFunctions.CC_IsExteriorDoor(CType(SourceWindow, Window))
+        Dim IsTeutonicEntranceDoor As Boolean = CSSharedFunctions.CC_IsTeutonicEntranceDoor(CType(SourceWindow, Window))
 
         'get unit type
         Dim UnitTypeValue As String = GetQuestionCurrentBackEndValue(CType(SourceWindow, AWindow), "Unit", "Unit Type")
         Dim PerformanceValue As String = GetQuestionCurrentBackEndValue(CType(SourceWindow, AWindow), "Performance", "Performance")
 
-        Dim IsUserOnDevserver As Boolean = SharedFunctions.CC_IsUserOnDevServer(CType(SourceWindow, Window))
+        Dim IsUserOnDevserver As Boolean = CSSharedFunctions.CC_IsUserOnDevServer(CType(SourceWindow, Window))
 
         If (Is4500 And IsExteriorDoor And PerformanceValue = "Commercial Performance") Or (IsTeutonicEntranceDoor And (UnitTypeValue = "Complete Unit" Or UnitTypeValue = "Mull Kit" Or UnitTypeValue = "Sash Only" Or UnitTypeValue _
                                                                                                                = "Glass Only")) Then BottomRail12.Visible = True

@@ -45,27 +45,27 @@ Partial Public Class WindowQuestionFiltering_Unit
         Dim bolIsVistaLuxeWoodCore As Boolean
         Dim bolisdevserver As Boolean
 
-        strUnit = VSAPKLibrary.CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model")
-        strUnitType = VSAPKLibrary.CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
-        strFrameType = VSAPKLibrary.CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Frame Type")
+        strUnit = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model")
+        strUnitType = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
+        strFrameType = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Frame Type")
 
-        bolIsInteriorSwingingDoor = VSAPKLibrary.CSSharedFunctions.CC_IsInteriorSwingingDoor(SourceWindow)
-        bolIsInteriorPocketDoor = VSAPKLibrary.CSSharedFunctions.CC_IsInteriorPocketDoor(SourceWindow)
-        bolIsCasementProduct = VSAPKLibrary.CSSharedFunctions.CC_IsCasementProduct(SourceWindow)
-        bolIsAwning = VSAPKLibrary.CSSharedFunctions.CC_IsAwning(SourceWindow)
-        bolIsDoubleSingleHungStudio = VSAPKLibrary.CSSharedFunctions.CC_IsDoubleSingleHungStudio(SourceWindow)
-        bolIsDoubleSingleHungTransom = VSAPKLibrary.CSSharedFunctions.CC_IsDoubleSingleHungTransom(SourceWindow)
-        bolIsInswingCasement = VSAPKLibrary.CSSharedFunctions.CC_IsInswingCasement(SourceWindow)
-        bolIsInswingFrenchCasement = VSAPKLibrary.CSSharedFunctions.CC_IsInswingFrenchCasement(SourceWindow)
-        bolIsSwingingDoorTransom = VSAPKLibrary.CSSharedFunctions.CC_IsSwingingDoorTransom(SourceWindow)
-        bolIsSlidingDoorTransom = VSAPKLibrary.CSSharedFunctions.CC_IsSlidingDoorTransom(SourceWindow)
-        bolIsVinyl = VSAPKLibrary.CSSharedFunctions.CC_IsVinyl(SourceWindow)
-        bolIsVistaLuxeAL = VSAPKLibrary.CSSharedFunctions.CC_IsVistaLuxeAL(SourceWindow)
-        bolIsVistaLuxeDirectSet = VSAPKLibrary.CSSharedFunctions.CC_IsVistaLuxeDirectSet(SourceWindow)
-        bolIsMiteredCorner = VSAPKLibrary.CSSharedFunctions.CC_IsMiteredCorner(SourceWindow)
-        bolIsBoxedCornerPost = VSAPKLibrary.CSSharedFunctions.CC_IsBoxedCornerPost(SourceWindow)
-        bolIsVistaLuxeWoodCore = VSAPKLibrary.CSSharedFunctions.CC_IsVistaLuxeWoodCore(SourceWindow)
-        bolisdevserver = VSAPKLibrary.CSSharedFunctions.CC_IsUserOnDevServer(SourceWindow)
+        bolIsInteriorSwingingDoor = CSSharedFunctions.CC_IsInteriorSwingingDoor(SourceWindow)
+        bolIsInteriorPocketDoor = CSSharedFunctions.CC_IsInteriorPocketDoor(SourceWindow)
+        bolIsCasementProduct = CSSharedFunctions.CC_IsCasementProduct(SourceWindow)
+        bolIsAwning = CSSharedFunctions.CC_IsAwning(SourceWindow)
+        bolIsDoubleSingleHungStudio = CSSharedFunctions.CC_IsDoubleSingleHungStudio(SourceWindow)
+        bolIsDoubleSingleHungTransom = CSSharedFunctions.CC_IsDoubleSingleHungTransom(SourceWindow)
+        bolIsInswingCasement = CSSharedFunctions.CC_IsInswingCasement(SourceWindow)
+        bolIsInswingFrenchCasement = CSSharedFunctions.CC_IsInswingFrenchCasement(SourceWindow)
+        bolIsSwingingDoorTransom = CSSharedFunctions.CC_IsSwingingDoorTransom(SourceWindow)
+        bolIsSlidingDoorTransom = CSSharedFunctions.CC_IsSlidingDoorTransom(SourceWindow)
+        bolIsVinyl = CSSharedFunctions.CC_IsVinyl(SourceWindow)
+        bolIsVistaLuxeAL = CSSharedFunctions.CC_IsVistaLuxeAL(SourceWindow)
+        bolIsVistaLuxeDirectSet = CSSharedFunctions.CC_IsVistaLuxeDirectSet(SourceWindow)
+        bolIsMiteredCorner = CSSharedFunctions.CC_IsMiteredCorner(SourceWindow)
+        bolIsBoxedCornerPost = CSSharedFunctions.CC_IsBoxedCornerPost(SourceWindow)
+        bolIsVistaLuxeWoodCore = CSSharedFunctions.CC_IsVistaLuxeWoodCore(SourceWindow)
+        bolisdevserver = CSSharedFunctions.CC_IsUserOnDevServer(SourceWindow)
 
         ' A door transom whose model matches a crank out or push out casement profile is
         ' treated as a casement product. It can then get the CasementProduct code and the
@@ -101,9 +101,9 @@ Partial Public Class WindowQuestionFiltering_Unit
            Not bolIsInswingCasement And Not bolIsInswingFrenchCasement And Not bolIsVinyl And Not bolIsVistaLuxeAL And Not strUnitType = "Glass Only" Or bolIsVistaLuxeDirectSet) Then
 
             Dim answCode As String = ""
-            Dim strHinging As String = VSAPKLibrary.CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging")
-            Dim strPerformance As String = VSAPKLibrary.CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Performance", "Performance")
-            Dim strHardware As String = VSAPKLibrary.CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Screen")
+            Dim strHinging As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging")
+            Dim strPerformance As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Performance", "Performance")
+            Dim strHardware As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Screen")
 
             Dim bolIsDirectSet As Boolean
             Dim bolIsComponentParts As Boolean
@@ -118,18 +118,18 @@ Partial Public Class WindowQuestionFiltering_Unit
             Dim bolIsFrenchCasement As Boolean
             Dim bolIsSpringScreenConversionKit As Boolean
 
-            bolIsDirectSet = VSAPKLibrary.CSSharedFunctions.CC_IsDirectSet(SourceWindow)
-            bolIsComponentParts = VSAPKLibrary.CSSharedFunctions.CC_IsComponentParts(SourceWindow)
-            bolIsComponentPartsStops = VSAPKLibrary.CSSharedFunctions.CC_IsComponentPartsStops(SourceWindow)
-            bolIsComponentPartsStopsOperatorCover = VSAPKLibrary.CSSharedFunctions.CC_IsComponentPartsStopsOperatorCover(SourceWindow)
-            bolCasementTransomPicture = VSAPKLibrary.CSSharedFunctions.CC_IsCasementTransomPicture(SourceWindow)
-            bolIsVistaLuxe = VSAPKLibrary.CSSharedFunctions.CC_IsVistaLuxe(SourceWindow)
-            bolIsUltra = VSAPKLibrary.CSSharedFunctions.CC_IsUltra(SourceWindow)
-            bolIsHeritage = VSAPKLibrary.CSSharedFunctions.CC_IsHeritage(SourceWindow)
-            bolIsClassic = VSAPKLibrary.CSSharedFunctions.CC_IsClassic(SourceWindow)
-            bolIsVivante = VSAPKLibrary.CSSharedFunctions.CC_IsVivante(SourceWindow)
-            bolIsFrenchCasement = VSAPKLibrary.CSSharedFunctions.CC_IsFrenchCasement(SourceWindow)
-            bolIsSpringScreenConversionKit = VSAPKLibrary.CSSharedFunctions.CC_IsSpringScreenConversionKit(SourceWindow)
+            bolIsDirectSet = CSSharedFunctions.CC_IsDirectSet(SourceWindow)
+            bolIsComponentParts = CSSharedFunctions.CC_IsComponentParts(SourceWindow)
+            bolIsComponentPartsStops = CSSharedFunctions.CC_IsComponentPartsStops(SourceWindow)
+            bolIsComponentPartsStopsOperatorCover = CSSharedFunctions.CC_IsComponentPartsStopsOperatorCover(SourceWindow)
+            bolCasementTransomPicture = CSSharedFunctions.CC_IsCasementTransomPicture(SourceWindow)
+            bolIsVistaLuxe = CSSharedFunctions.CC_IsVistaLuxe(SourceWindow)
+            bolIsUltra = CSSharedFunctions.CC_IsUltra(SourceWindow)
+            bolIsHeritage = CSSharedFunctions.CC_IsHeritage(SourceWindow)
+            bolIsClassic = CSSharedFunctions.CC_IsClassic(SourceWindow)
+            bolIsVivante = CSSharedFunctions.CC_IsVivante(SourceWindow)
+            bolIsFrenchCasement = CSSharedFunctions.CC_IsFrenchCasement(SourceWindow)
+            bolIsSpringScreenConversionKit = CSSharedFunctions.CC_IsSpringScreenConversionKit(SourceWindow)
             ' Hiding Vivante here can be undone later only by the French casement step, which
             ' sets the question visible again.
             If bolIsVivante Then
@@ -163,7 +163,7 @@ Partial Public Class WindowQuestionFiltering_Unit
             If bolIsVistaLuxe Then
                 If bolIsVistaLuxeDirectSet Then
                     If bolIsMiteredCorner Then
-                        Dim strBackendFracThickVal As String = VSAPKLibrary.CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Glass", "Fractional Glass Thickness")
+                        Dim strBackendFracThickVal As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Glass", "Fractional Glass Thickness")
                         If strBackendFracThickVal = "7/8""" Or strBackendFracThickVal = "1 3/8""" Or strBackendFracThickVal = "" Then
                             'Do nothing as this thickness is allowed to have a lip.
                         Else
@@ -342,15 +342,15 @@ Partial Public Class WindowQuestionFiltering_Unit
     ''' </summary>
     Private Sub FilterUnitPackage(ByVal SourceWindow As AWindow, ByRef UnitPackage As Question)
         If Not UnitPackage Is Nothing Then
-            Dim bolIsUltra As Boolean = VSAPKLibrary.CSSharedFunctions.CC_IsUltra(SourceWindow)
-            Dim bolIsCasementProduct As Boolean = VSAPKLibrary.CSSharedFunctions.CC_IsCasementProduct(SourceWindow)
-            Dim bolIsDoubleHung As BomAssemblyTypes = VSAPKLibrary.CSSharedFunctions.CC_IsDoubleHung(SourceWindow)
-            Dim bolIsSingleHung As BomAssemblyTypes = VSAPKLibrary.CSSharedFunctions.CC_IsSingleHung(SourceWindow)
-            Dim bolIsBay As BomAssemblyTypes = VSAPKLibrary.CSSharedFunctions.CC_IsBay(SourceWindow)
-            Dim bolIsDoorTransom As BomAssemblyTypes = VSAPKLibrary.CSSharedFunctions.CC_IsDoubleSingleHungTransom(SourceWindow)
-            Dim bolIsDoubleSingleHungStudio As BomAssemblyTypes = VSAPKLibrary.CSSharedFunctions.CC_IsDoubleSingleHungStudio(SourceWindow)
-            Dim strUnitType As String = VSAPKLibrary.CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
-            Dim strPerformance As String = VSAPKLibrary.CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Performance", "Performance")
+            Dim bolIsUltra As Boolean = CSSharedFunctions.CC_IsUltra(SourceWindow)
+            Dim bolIsCasementProduct As Boolean = CSSharedFunctions.CC_IsCasementProduct(SourceWindow)
+            Dim bolIsDoubleHung As BomAssemblyTypes = CSSharedFunctions.CC_IsDoubleHung(SourceWindow)
+            Dim bolIsSingleHung As BomAssemblyTypes = CSSharedFunctions.CC_IsSingleHung(SourceWindow)
+            Dim bolIsBay As BomAssemblyTypes = CSSharedFunctions.CC_IsBay(SourceWindow)
+            Dim bolIsDoorTransom As BomAssemblyTypes = CSSharedFunctions.CC_IsDoubleSingleHungTransom(SourceWindow)
+            Dim bolIsDoubleSingleHungStudio As BomAssemblyTypes = CSSharedFunctions.CC_IsDoubleSingleHungStudio(SourceWindow)
+            Dim strUnitType As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
+            Dim strPerformance As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Performance", "Performance")
             Dim answerCode As String = ""
             ' "All" needs an Ultra casement with one of the four unit types, outside the
             ' Backdoor configuration. Ultra hung, transom, studio or bay units with the same
@@ -400,11 +400,11 @@ Partial Public Class WindowQuestionFiltering_Unit
         Dim bolIs4500 As Boolean
         Dim bolIsTiltTurn As Boolean
         Dim bolIsVistaLuxeAL As Boolean
-        Dim bolIsUltra As Boolean = VSAPKLibrary.CSSharedFunctions.CC_IsUltra(SourceWindow)
-        bolIs4500 = VSAPKLibrary.CSSharedFunctions.CC_Is4500(SourceWindow)
-        bolIsVistaLuxeAL = VSAPKLibrary.CSSharedFunctions.CC_IsVistaLuxeAL(SourceWindow)
-        bolIsTiltTurn = VSAPKLibrary.CSSharedFunctions.CC_IsTiltTurn(SourceWindow)
-        Dim bolIsComponentPartsExtCasing As Boolean = VSAPKLibrary.CSSharedFunctions.CC_IsComponentPartsExtCasing(SourceWindow)
+        Dim bolIsUltra As Boolean = CSSharedFunctions.CC_IsUltra(SourceWindow)
+        bolIs4500 = CSSharedFunctions.CC_Is4500(SourceWindow)
+        bolIsVistaLuxeAL = CSSharedFunctions.CC_IsVistaLuxeAL(SourceWindow)
+        bolIsTiltTurn = CSSharedFunctions.CC_IsTiltTurn(SourceWindow)
+        Dim bolIsComponentPartsExtCasing As Boolean = CSSharedFunctions.CC_IsComponentPartsExtCasing(SourceWindow)
         ' Ultra units lose Basic Frame and Finished Frame; all other units lose Flush Unit.
         If (bolIsUltra = True) Then
             If Not ConstructionType.Answers("Basic Frame") Is Nothing Then ConstructionType.Answers("Basic Frame").Visible = False

@@ -321,7 +321,7 @@ Partial Public Class WindowQuestionFiltering_Glass
                 '> the unit is a pribenia myq unit
                 '> the myQ Pet Portal is Like Obscure or Obscure
                 GlassPattern.SetCurrentAnswer("Pattern 62")
-                GlassPattern.AnsweredBy = WeltaRia.AnsweredBy.Rule
+                GlassPattern.AnsweredBy = AnsweredBy.Rule
             End If
         End If
 

@@ -138,14 +138,14 @@ ByRef GlassPreserveNeat As WeltaRia.Question)
 
 		' A recorded answer is cleared if any Glass sub-unit has an unanswered "Obscure /
 		' Opaque Glass" question. One such sub-unit is enough.
-		If Not GlassPreserveNeat.AnsweredBy = WeltaRia.AnsweredBy.None Then
+		If Not GlassPreserveNeat.AnsweredBy = AnsweredBy.None Then
 			For Each GlassWindowChild As WeltaRia.Window In FindSubUnits(SourceWindow, "Glass")
 				Dim QuestionGroup As QuestionGroup = GlassWindowChild.QuestionGroups.Item("Glass")
 				If Not QuestionGroup Is Nothing Then
 					Dim Question As Question = QuestionGroup.Questions.Item("Obscure / Opaque Glass")
 					If Not Question Is Nothing Then
-						If Question.AnsweredBy = WeltaRia.AnsweredBy.None Then
-							GlassPreserveNeat.AnsweredBy = WeltaRia.AnsweredBy.None
+						If Question.AnsweredBy = AnsweredBy.None Then
+							GlassPreserveNeat.AnsweredBy = AnsweredBy.None
 							Exit For
 						End If
 					End If
@@ -186,7 +186,7 @@ ByRef GlassPreserveNeat As WeltaRia.Question)
 			If IsVinyl And AllowVinylWidthSpecialCombinations _
 			AndAlso Not GlassPreserveNeat.CurrentAnswer Is Nothing AndAlso GlassPreserveNeat.CurrentAnswer.Visible _
 			AndAlso GlassPreserveNeat.CurrentAnswerBackendName = "No Preserve or Neat+ Coating" Then _
-				GlassPreserveNeat.AnsweredBy = WeltaRia.AnsweredBy.None
+				GlassPreserveNeat.AnsweredBy = AnsweredBy.None
 		End If
 
 		If Not GlassPreserveNeat Is Nothing Then
@@ -194,7 +194,7 @@ ByRef GlassPreserveNeat As WeltaRia.Question)
 			' the value but is not marked as answered.
 			If CC_IsCGImyQ(SourceWindow) Then
 				GlassPreserveNeat.SetCurrentAnswer("No Preserve or Neat+ Coating")
-				GlassPreserveNeat.AnsweredBy = WeltaRia.AnsweredBy.None
+				GlassPreserveNeat.AnsweredBy = AnsweredBy.None
 			End If
 		End If
 

@@ -320,7 +320,7 @@ Partial Public Class WindowQuestionFiltering_Glass
             If justNeedTemperedGlass Then
                 If Tempered IsNot Nothing Then
                     If Tempered.CurrentAnswer IsNot Nothing AndAlso Tempered.CurrentAnswer.Visible AndAlso Tempered.CurrentAnswerBackendName = "Yes" Then
-                        Tempered.AnsweredBy = WeltaRia.AnsweredBy.Translation
+                        Tempered.AnsweredBy = AnsweredBy.Translation
                     End If
                 End If
             End If

@@ -800,7 +800,7 @@ Partial Public Class WindowQuestionFiltering_Glass
                 'If the pet portal glass is Clear or Obscure then default to Clear
                 If pet_glass_pref.Contains("Clear") Or pet_glass_pref.Contains("Obscure") Then
                     GlassType.SetCurrentAnswer("Clear")
-                    GlassType.AnsweredBy = WeltaRia.AnsweredBy.Filter
+                    GlassType.AnsweredBy = AnsweredBy.Filter
                 End If
             End If
         End If

@@ -142,7 +142,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
             If bolIsWoodScreen And strScreenFinishColor <> "Screen Only" And Not bolIsComponent And strInteriorFinish <> "" Then
                 If ScreenFinish.Answers(strInteriorFinish) IsNot Nothing Then
                     ScreenFinish.CurrentAnswer = ScreenFinish.Answers(strInteriorFinish)
-                    ScreenFinish.AnsweredBy = WeltaRia.AnsweredBy.SetByBackend
+                    ScreenFinish.AnsweredBy = AnsweredBy.SetByBackend
                 End If
             End If
         End If
@@ -254,10 +254,10 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color
                     ' Paint are never pre-selected.
                     If strInteriorFrameColor <> "" AndAlso ScreenFinishColor.Answers(strInteriorFrameColor) IsNot Nothing Then
                         ScreenFinishColor.CurrentAnswer = ScreenFinishColor.Answers(strInteriorFrameColor)
-                        ScreenFinishColor.AnsweredBy = WeltaRia.AnsweredBy.SetByBackend
+                        ScreenFinishColor.AnsweredBy = AnsweredBy.SetByBackend
                     ElseIf strInteriorColor <> "" AndAlso ScreenFinishColor.Answers(strInteriorColor) IsNot Nothing Then
                         ScreenFinishColor.CurrentAnswer = ScreenFinishColor.Answers(strInteriorColor)
-                        ScreenFinishColor.AnsweredBy = WeltaRia.AnsweredBy.SetByBackend
+                        ScreenFinishColor.AnsweredBy = AnsweredBy.SetByBackend
                     End If
                 End If
             End If

@@ -426,7 +426,7 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
                         And bCustomSlabSubUnit = True Then
                         ' Marks the dimension as answered by the finish rules in the same
                         ' multi-slide corner case that filtered the answers above.
-                        oDimension.AnsweredBy = WeltaRia.AnsweredBy.AppropriateFinish
+                        oDimension.AnsweredBy = AnsweredBy.AppropriateFinish
                     End If
 
 

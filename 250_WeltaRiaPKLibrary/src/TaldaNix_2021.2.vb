@@ -17,7 +17,7 @@ Partial Public Class TaldaNix_2021
     ' * return a single value based on the parameters and current configuration 
     ' * of a passed window.                                                     
     ' ***************************************************************************
-    Public Overloads Function CustomValue(ByVal FunctionName As String, ByVal oCommon As VSACommon, ByVal oWindow As WeltaRia.Window, ByRef FunctionFound As Boolean) As Single
+    Public Overloads Function CustomValue(ByVal FunctionName As String, ByVal oCommon As VSACommon, ByVal oWindow As WeltaRia.Window, Optional ByRef FunctionFound As Boolean = False) As Single
         ' Dispatches a named pricing rule to the routine that calculates it and returns that
         ' routine's value. The name must match a case label exactly, and under VB's default binary
         ' compare the match is case-sensitive, so a misspelled or differently cased name matches

@@ -14,7 +14,7 @@ Partial Public Class Pricing_JK_2021
     ''' result is 0. FunctionFound is never set to False here; in those cases it keeps whatever
     ''' value the caller passed in, so callers should clear it before the call.
     ''' </summary>
-    Public Function CustomValue(ByVal FunctionName As String, ByVal oCommon As VSACommon, ByVal oWindow As Window, ByRef FunctionFound As Boolean) As Single
+    Public Function CustomValue(ByVal FunctionName As String, ByVal oCommon As VSACommon, ByVal oWindow As Window, Optional ByRef FunctionFound As Boolean = False) As Single
         ' Select Case stops at the first matching label. A repeated label further down would never
         ' run, so a new request name needs a label of its own. Matching follows the file's Option
         ' Compare setting; under the default binary compare, "returnscreenprice" would not match.

@@ -59,22 +59,22 @@ Partial Public Class Pricing_MM_2021
 		Dim PriceBookID As Integer = 0
 		PriceBookID = GetPriceBookID(oWindow.LibraryObject)
 		'FNs for QueryStrings
-		DoubleHungJambliner = WeltaRia.CSSharedFunctions.CC_IsDoubleHung(oWindow)
-		SingleHungJambliner = WeltaRia.CSSharedFunctions.CC_IsSingleHung(oWindow)
-		SashKit = WeltaRia.CSSharedFunctions.CC_IsSashKit(oWindow)
-		CustomSize = WeltaRia.CSSharedFunctions.CC_IsCustomSizeUnit(oWindow)
-		DoubleSliding = WeltaRia.CSSharedFunctions.CC_IsDoubleSlider(oWindow)
-		TripleSliding = WeltaRia.CSSharedFunctions.CC_IsTripleSlider(oWindow)
-		FS = WeltaRia.CSSharedFunctions.CC_IsFieldService(oWindow)
-		SingleSliding = WeltaRia.CSSharedFunctions.CC_IsSingleSliding(oWindow)
-		CasementAwning = WeltaRia.CSSharedFunctions.CC_IsDoubleSliding(oWindow)
-		PictureSliding = WeltaRia.CSSharedFunctions.CC_IsTripleSliding(oWindow)
-		QuadSliding = WeltaRia.CSSharedFunctions.CC_IsQuadSliding(oWindow)
+		DoubleHungJambliner = CSSharedFunctions.CC_IsDoubleHung(oWindow)
+		SingleHungJambliner = CSSharedFunctions.CC_IsSingleHung(oWindow)
+		SashKit = CSSharedFunctions.CC_IsSashKit(oWindow)
+		CustomSize = CSSharedFunctions.CC_IsCustomSizeUnit(oWindow)
+		DoubleSliding = CSSharedFunctions.CC_IsDoubleSlider(oWindow)
+		TripleSliding = CSSharedFunctions.CC_IsTripleSlider(oWindow)
+		FS = CSSharedFunctions.CC_IsFieldService(oWindow)
+		SingleSliding = CSSharedFunctions.CC_IsSingleSliding(oWindow)
+		CasementAwning = CSSharedFunctions.CC_IsDoubleSliding(oWindow)
+		PictureSliding = CSSharedFunctions.CC_IsTripleSliding(oWindow)
+		QuadSliding = CSSharedFunctions.CC_IsQuadSliding(oWindow)
 
-		SubUnitType = WeltaRia.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Sub Unit Type", True, "")
-		ForWhichSubUnit = WeltaRia.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "For Which Sub Unit", True, "")
-		NominalSize = WeltaRia.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Nominal Size", False, "")
-		StackedLiteCfgStyle = WeltaRia.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True, "")
+		SubUnitType = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Sub Unit Type", True, "")
+		ForWhichSubUnit = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "For Which Sub Unit", True, "")
+		NominalSize = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Nominal Size", False, "")
+		StackedLiteCfgStyle = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True, "")
 
 		JamblinerNeededType = "Yes"
 		QuestionSubUnitLocation = ""
@@ -191,8 +191,8 @@ Partial Public Class Pricing_MM_2021
 		Dim PriceBookID As Integer = 0
 		PriceBookID = GetPriceBookID(oWindow.LibraryObject)
 
-		SashKit = WeltaRia.CSSharedFunctions.CC_IsSashKit(oWindow)
-		LooseJambliner = WeltaRia.CSSharedFunctions.CC_IsLooseJambliner(oWindow)
+		SashKit = CSSharedFunctions.CC_IsSashKit(oWindow)
+		LooseJambliner = CSSharedFunctions.CC_IsLooseJambliner(oWindow)
 
 		If SashKit Or LooseJambliner Then
 
@@ -274,42 +274,42 @@ Partial Public Class Pricing_MM_2021
 
 
 
-		CaseInterior = WeltaRia.CSSharedFunctions.CC_IsCasement(oWindow)
-		CasementAwning = WeltaRia.CSSharedFunctions.CC_IsAwning(oWindow)
-		CasementAwningTransom = WeltaRia.CSSharedFunctions.CC_IsCasementAwningPicture(oWindow)
-		CaseInts = WeltaRia.CSSharedFunctions.CC_IsCasementAwningTransom(oWindow)
-		VertiWeld = WeltaRia.CSSharedFunctions.CC_IsCasementBay(oWindow)
-		CaseBay = WeltaRia.CSSharedFunctions.CC_IsCasementBow(oWindow)
-		SlidingDH = WeltaRia.CSSharedFunctions.CC_IsDoubleHung(oWindow)
-		SlidingDH2 = WeltaRia.CSSharedFunctions.CC_IsDoubleHungBay(oWindow)
-		SlidingSlH2 = WeltaRia.CSSharedFunctions.CC_IsSingleHung(oWindow)
-		SlidingCst = WeltaRia.CSSharedFunctions.CC_IsDoubleSlider(oWindow)
-		SlidingDr = WeltaRia.CSSharedFunctions.CC_IsSingleSlider(oWindow)
-		SlidingDHT = WeltaRia.CSSharedFunctions.CC_IsDoubleHungStudio(oWindow)
-		SlidingSLHT = WeltaRia.CSSharedFunctions.CC_IsSingleHungStudio(oWindow)
-		SlidingDrT = WeltaRia.CSSharedFunctions.CC_IsDoubleHungTransom(oWindow)
-		SlidingPICTr = WeltaRia.CSSharedFunctions.CC_IsSingleHungTransom(oWindow)
-		SlidingSlH = WeltaRia.CSSharedFunctions.CC_IsPictureSlider(oWindow)
-		SlidingSL = WeltaRia.CSSharedFunctions.CC_IsTripleSlider(oWindow)
-		SlidingPict = WeltaRia.CSSharedFunctions.CC_IsSlidingDoor(oWindow)
-		SlidingDoorTransom = WeltaRia.CSSharedFunctions.CC_IsSlidingDoorTransom(oWindow)
-		XDrT = WeltaRia.CSSharedFunctions.CC_IsSwingingDoorTransom(oWindow)
+		CaseInterior = CSSharedFunctions.CC_IsCasement(oWindow)
+		CasementAwning = CSSharedFunctions.CC_IsAwning(oWindow)
+		CasementAwningTransom = CSSharedFunctions.CC_IsCasementAwningPicture(oWindow)
+		CaseInts = CSSharedFunctions.CC_IsCasementAwningTransom(oWindow)
+		VertiWeld = CSSharedFunctions.CC_IsCasementBay(oWindow)
+		CaseBay = CSSharedFunctions.CC_IsCasementBow(oWindow)
+		SlidingDH = CSSharedFunctions.CC_IsDoubleHung(oWindow)
+		SlidingDH2 = CSSharedFunctions.CC_IsDoubleHungBay(oWindow)
+		SlidingSlH2 = CSSharedFunctions.CC_IsSingleHung(oWindow)
+		SlidingCst = CSSharedFunctions.CC_IsDoubleSlider(oWindow)
+		SlidingDr = CSSharedFunctions.CC_IsSingleSlider(oWindow)
+		SlidingDHT = CSSharedFunctions.CC_IsDoubleHungStudio(oWindow)
+		SlidingSLHT = CSSharedFunctions.CC_IsSingleHungStudio(oWindow)
+		SlidingDrT = CSSharedFunctions.CC_IsDoubleHungTransom(oWindow)
+		SlidingPICTr = CSSharedFunctions.CC_IsSingleHungTransom(oWindow)
+		SlidingSlH = CSSharedFunctions.CC_IsPictureSlider(oWindow)
+		SlidingSL = CSSharedFunctions.CC_IsTripleSlider(oWindow)
+		SlidingPict = CSSharedFunctions.CC_IsSlidingDoor(oWindow)
+		SlidingDoorTransom = CSSharedFunctions.CC_IsSlidingDoorTransom(oWindow)
+		XDrT = CSSharedFunctions.CC_IsSwingingDoorTransom(oWindow)
 
-		XDr = WeltaRia.CSSharedFunctions.CC_IsExteriorDoor(oWindow)
-		BasementJustNo = WeltaRia.CSSharedFunctions.CC_IsBasement(oWindow)
-		CustomSize = WeltaRia.CSSharedFunctions.CC_IsCustomSizeUnit(oWindow)
-		QuestionShape = WeltaRia.CSSharedFunctions.CC_IsRectangle(oWindow)
-		QuestionShapeOct = WeltaRia.CSSharedFunctions.CC_IsOctagon(oWindow)
-		QuestionShapeRadius = WeltaRia.CSSharedFunctions.CC_IsStandardRoundTop(oWindow)
-		QuestionFrenchHinged = WeltaRia.CSSharedFunctions.CC_IsFrenchHinged(oWindow)
+		XDr = CSSharedFunctions.CC_IsExteriorDoor(oWindow)
+		BasementJustNo = CSSharedFunctions.CC_IsBasement(oWindow)
+		CustomSize = CSSharedFunctions.CC_IsCustomSizeUnit(oWindow)
+		QuestionShape = CSSharedFunctions.CC_IsRectangle(oWindow)
+		QuestionShapeOct = CSSharedFunctions.CC_IsOctagon(oWindow)
+		QuestionShapeRadius = CSSharedFunctions.CC_IsStandardRoundTop(oWindow)
+		QuestionFrenchHinged = CSSharedFunctions.CC_IsFrenchHinged(oWindow)
 
 
-		Impact = WeltaRia.CSSharedFunctions.CC_IsImpact(oWindow)
+		Impact = CSSharedFunctions.CC_IsImpact(oWindow)
 
-		QuestionNominalSize = WeltaRia.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Nominal Size", False, "")
-		QuestionHinging = WeltaRia.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Hinging", True, "")
-		QuestionPerformance = WeltaRia.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Performance", "Performance", True, "")
-		QuestionCenterPict = WeltaRia.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Center Picture", True, "")
+		QuestionNominalSize = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Nominal Size", False, "")
+		QuestionHinging = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Hinging", True, "")
+		QuestionPerformance = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Performance", "Performance", True, "")
+		QuestionCenterPict = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Center Picture", True, "")
 		ProductType = CStr(oWindow.ProductType)
 		QuestionOverrideType = CStr(oWindow.BaseProductType)
 		ShapeValue = CStr(oWindow.Shape)
@@ -524,14 +524,14 @@ Partial Public Class Pricing_MM_2021
 		'Find the node's top wrapping
 		TopWrapping = rootNode.ParentWrapping
 
-		SelectedItemZero = WeltaRia.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Which Piece", True, "")
-		ComponentPart = WeltaRia.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Component Part", True, "")
-		WindowType = WeltaRia.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True, "")
-		QuestionSubUnit = WeltaRia.CSSharedFunctions.GetQuestionCurrentBackEndValue(CType(TopWrapping, VSAWrapping), "Casing-Jambs-Trim", "Interior Casing/Accessories", True, "")
+		SelectedItemZero = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Which Piece", True, "")
+		ComponentPart = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Component Part", True, "")
+		WindowType = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True, "")
+		QuestionSubUnit = CSSharedFunctions.GetQuestionCurrentBackEndValue(CType(TopWrapping, VSAWrapping), "Casing-Jambs-Trim", "Interior Casing/Accessories", True, "")
 
 
-		SlidingD = WeltaRia.CSSharedFunctions.CC_IsDoubleSlider(oWindow)
-		SlidingTS = WeltaRia.CSSharedFunctions.CC_IsTripleSlider(oWindow)
+		SlidingD = CSSharedFunctions.CC_IsDoubleSlider(oWindow)
+		SlidingTS = CSSharedFunctions.CC_IsTripleSlider(oWindow)
 
 		'the unit is balance cover (on new prices not needed we just need to correct on old prices for DS and TS and then need to cut bc percentages)
 		Dim oWindowWidthFl, oWindowHeightFl As Single
@@ -540,10 +540,10 @@ Partial Public Class Pricing_MM_2021
 
 		' Width and height are divided by 12 to give feet. The 3-side and 4-side totals are
 		' multiplied by the rate with no division.
-		oWindowWidthFl = WeltaRia.CSSharedFunctions.CustomValue("GetSMGOverallROWidth", oCommon, oWindow)
-		oWindowHeightFl = WeltaRia.CSSharedFunctions.CustomValue("GetSMGOverallROHeight", oCommon, oWindow)
-		DHSash3Sides = WeltaRia.CSSharedFunctions.CustomValue("CalculateSMGOverallRoughOpeningPerFt3Sides", oCommon, oWindow)
-		DHSash4Sides = WeltaRia.CSSharedFunctions.CustomValue("CalculateSMGOverallRoughOpeningPerFt4Sides", oCommon, oWindow)
+		oWindowWidthFl = CSSharedFunctions.CustomValue("GetSMGOverallROWidth", oCommon, oWindow)
+		oWindowHeightFl = CSSharedFunctions.CustomValue("GetSMGOverallROHeight", oCommon, oWindow)
+		DHSash3Sides = CSSharedFunctions.CustomValue("CalculateSMGOverallRoughOpeningPerFt3Sides", oCommon, oWindow)
+		DHSash4Sides = CSSharedFunctions.CustomValue("CalculateSMGOverallRoughOpeningPerFt4Sides", oCommon, oWindow)
 
 		' Balance Cover takes priority over a drywall receptor casing, which takes priority over
 		' Sash Stop, and the rate key follows that order. A sash stop without a drywall receptor

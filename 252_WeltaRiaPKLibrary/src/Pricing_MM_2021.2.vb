@@ -21,7 +21,7 @@ Partial Public Class Pricing_MM_2021
   ''' is Off, each helper's result is converted to Single implicitly. A helper that returns a
   ''' wider type is narrowed here without a compile error.
   ''' </summary>
-  Public Overloads Function CustomValue(ByVal FunctionName As String, ByVal oCommon As VSACommon, ByVal oWindow As Window, ByRef FunctionFound As Boolean) As Single
+  Public Overloads Function CustomValue(ByVal FunctionName As String, ByVal oCommon As VSACommon, ByVal oWindow As Window, Optional ByRef FunctionFound As Boolean = False) As Single
 
     ' Names are matched against the Case labels as whole strings, with no trimming. A Nothing or
     ' empty FunctionName matches no label, so it falls through to End Select and returns 0

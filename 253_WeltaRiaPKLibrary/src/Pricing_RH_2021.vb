@@ -30,7 +30,7 @@ Partial Public Class Pricing_RH_2021
     ''' the default for Single. A caller therefore sees the same result for an unknown name and
     ''' for a known name with no window.
     ''' </summary>
-    Public Function CustomValue(ByVal FunctionName As String, ByVal oCommon As WeltaRia.VSACommon, ByVal oWindow As WeltaRia.Window, ByRef FunctionFound As Boolean) As Single
+    Public Function CustomValue(ByVal FunctionName As String, ByVal oCommon As WeltaRia.VSACommon, ByVal oWindow As WeltaRia.Window, Optional ByRef FunctionFound As Boolean = False) As Single
 
         ' Every case sets FunctionFound before calling its helper. If the helper throws, the
         ' flag has already been set to True.

@@ -43,8 +43,8 @@ Partial Public Class BillOfMaterials_Hardware_Misc
   ''' Builds one part, adds it to the assembly when given, and copies the instructions onto it. The
   ''' caller's instruction list is consumed: it is cleared at the end, or created if Nothing.
   ''' </summary>
-  Public Sub CreatePartByLookup(ByVal oAssembly As TormeVex.MultilevelBom, ByVal strPartClass As String, ByVal strFamilyID As String, ByVal strPartID As String, ByVal strPartDescription As String, ByVal sPartValue As Single, ByVal strColor As String, _
-    ByVal strPartType As String, ByVal strProductSequence As String, ByRef oInstructionList As MultilevelBomInstructionList, ByVal oCustomQuestionList As QuestionList)
+  Public Sub CreatePartByLookup(ByVal oAssembly As TormeVex.MultilevelBom, ByVal strPartClass As String, ByVal strFamilyID As String, ByVal strPartID As String, ByVal strPartDescription As String, ByVal sPartValue As Single, Optional ByVal strColor As String = "", _
+    Optional ByVal strPartType As String = "", Optional ByVal strProductSequence As String = "", Optional ByRef oInstructionList As MultilevelBomInstructionList = Nothing, Optional ByVal oCustomQuestionList As QuestionList = Nothing)
 #Region " Begin code"
     If (oInstructionList Is Nothing) Then
       oInstructionList = New MultilevelBomInstructionList()

@@ -315,11 +315,11 @@ Partial Public Class BillOfMaterials_Frame_Sash
                                    ByVal strPartID As String, _
                                    ByVal strPartDescription As String, _
                                    ByVal sPartValue As Single, _
-                                   ByVal strColor As String, _
-                                   ByVal strPartType As String, _
-                                   ByVal strProductSequence As String, _
-                                   ByRef oInstructionList As MultilevelBomInstructionList, _
-                                   ByVal oCustomQuestionList As QuestionList)
+                                   Optional ByVal strColor As String = "", _
+                                   Optional ByVal strPartType As String = "", _
+                                   Optional ByVal strProductSequence As String = "", _
+                                   Optional ByRef oInstructionList As MultilevelBomInstructionList = Nothing, _
+                                   Optional ByVal oCustomQuestionList As QuestionList = Nothing)
 
         '---------------------------------------------------------------------------------
         ' This sub will add a hardware/ misc BOM part to the current assembly

@@ -187,7 +187,7 @@ Partial Public Class BillOfMaterials_Wrapping
         AddNewAssembyInstruction(oAssembly, "Frame Fingerjoints", Fingerjoints)
         AddNewAssembyInstruction(oAssembly, "Exterior Casing/Accessories Fingerjoints", ExtCasingFingerjoints)
     End Sub
-    Private Sub CreatePartByLookup(ByVal oAssembly As TormeVex.MultilevelBom, ByVal strPartClass As String, ByVal strFamilyID As String, ByVal strPartID As String, ByVal strPartDescription As String, ByVal sPartValue As Single, ByVal strColor As String, ByVal strPartType As String, ByVal strProductSequence As String, ByRef oInstructionList As TormeVex.MultilevelBomInstructionList, ByVal oCustomQuestionList As QuestionList)
+    Private Sub CreatePartByLookup(ByVal oAssembly As TormeVex.MultilevelBom, ByVal strPartClass As String, ByVal strFamilyID As String, ByVal strPartID As String, ByVal strPartDescription As String, ByVal sPartValue As Single, Optional ByVal strColor As String = "", Optional ByVal strPartType As String = "", Optional ByVal strProductSequence As String = "", Optional ByRef oInstructionList As TormeVex.MultilevelBomInstructionList = Nothing, Optional ByVal oCustomQuestionList As QuestionList = Nothing)
         ' The array order must match the parameter order of CreatePartByLookup in
         ' BillOfMaterials_Hardware_Misc, because the call is resolved by name at run time.
         LibraryObject.RunPKLibraryClassFunction(1025, "BillOfMaterials_Hardware_Misc", "CreatePartByLookup", New Object() {oAssembly, strPartClass, strFamilyID, strPartID, strPartDescription, sPartValue, strColor, strPartType, strProductSequence, oInstructionList, oCustomQuestionList})

@@ -191,7 +191,7 @@ Partial Public Class GeneratedScript_Pricing
 
             ' Rounds up in steps of 0.1, so 10.012 becomes 10.1. This rounded value replaces the
             ' full price under the same mod name.
-            dHPBasePrice = Round(dHPBasePrice, 0.1F, WeltaRia.RoundingDirections.Up)
+            dHPBasePrice = Round(dHPBasePrice, 0.1F, RoundingDirections.Up)
             m_CommonPriceMods.SetPriceModValue("Head\Seat Board Finish", dHPBasePrice)
             Me.AddPricingHistory("Head\Seat Board Finish", dHPBasePrice, -1, -1, -1, -1, _
                 "x", 88084, dHPFinalPrice, False)

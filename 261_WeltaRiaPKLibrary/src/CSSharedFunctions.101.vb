@@ -676,7 +676,7 @@ Partial Public Class CSSharedFunctions
     ''' example, 13 with iVersion 14 translates and 14 does not. A missing, empty or non-numeric
     ''' helper means no translation.
     ''' </summary>
-    Public Shared Function QATranslate_IsTranslateAllowed(ByVal SourceWindow As AWindow, ByVal iVersion As Integer) As Boolean
+    Public Shared Function QATranslate_IsTranslateAllowed(ByVal SourceWindow As AWindow, Optional ByVal iVersion As Integer = 0) As Boolean
         ' 11/17/2009 we are now creating a Translation specific question group under the Unit that will stoe the translate version information  "Translate Helper".
         ' It is a string value, non-hidden however, the default value will be hidden.  The first time the user runs a translate he will answer it, for an existing order
         ' Eng. will answer it with a previous version number, 13 (hidden).  Configurator will answer it with the latest PK code version, 101 (E,Q,I),

@@ -24,7 +24,7 @@ Partial Public Class CSSharedFunctions
 
             ' Only sub-windows whose SubUnitName contains "Glass" are examined. String.Contains is
             ' case-sensitive, so "glass" would not match.
-            oWindowList = SharedLibrary.GetGlassSubAssemblies(oWindow)
+            oWindowList = CSSharedFunctions.GetGlassSubAssemblies(oWindow)
 
             For Each eachSubWindow As Window In oWindowList
 
@@ -90,7 +90,7 @@ Partial Public Class CSSharedFunctions
             Dim oGlassSubWindow As Window = Nothing
             Dim oWindowList As WindowList = Nothing
 
-            oWindowList = SharedLibrary.GetGlassSubAssemblies(oWindow)
+            oWindowList = CSSharedFunctions.GetGlassSubAssemblies(oWindow)
 
             For Each eachSubWindow As Window In oWindowList
 
@@ -152,7 +152,7 @@ Partial Public Class CSSharedFunctions
             Dim oGlassSubWindow As Window = Nothing
             Dim oWindowList As WindowList = Nothing
 
-            oWindowList = SharedLibrary.GetGlassSubAssemblies(oWindow)
+            oWindowList = CSSharedFunctions.GetGlassSubAssemblies(oWindow)
 
             For Each eachSubWindow As Window In oWindowList
 
@@ -212,7 +212,7 @@ Partial Public Class CSSharedFunctions
             Dim oGlassSubWindow As Window = Nothing
             Dim oWindowList As WindowList = Nothing
 
-            oWindowList = SharedLibrary.GetGlassSubAssemblies(oWindow)
+            oWindowList = CSSharedFunctions.GetGlassSubAssemblies(oWindow)
 
             For Each eachSubWindow As Window In oWindowList
 
@@ -271,7 +271,7 @@ Partial Public Class CSSharedFunctions
             Dim oGlassSubWindow As Window = Nothing
             Dim oWindowList As WindowList = Nothing
 
-            oWindowList = SharedLibrary.GetGlassSubAssemblies(oWindow)
+            oWindowList = CSSharedFunctions.GetGlassSubAssemblies(oWindow)
 
             For Each eachSubWindow As Window In oWindowList
 

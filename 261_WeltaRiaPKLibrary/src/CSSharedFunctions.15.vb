@@ -427,7 +427,7 @@ ExitFunction:
             Dim strProduct As String
             strBaseProductType = oWindow.BaseProductType.ToString()
             blnIsPocketWindow = CC_IsPocketWindow(oWindow)
-            strProduct = WeltaRia.VSAPKLibrary.GetQuestionCurrentBackEndValue(oWindow, "Item Information", "Product")
+            strProduct = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Item Information", "Product")
 
             ' "Door" in either the base product type or the Product answer makes an item a door.
             ' Pocket windows are always excluded even though their names may contain "Door".

@@ -63,7 +63,7 @@ Partial Public Class CSSharedFunctions
         Return True
     End Function
 
-    Public Shared Function CustomString(ByVal FunctionName As String, ByVal oCommon As VSACommon, ByVal oWindow As Window) As String
+    Public Shared Function CustomString(ByVal FunctionName As String, Optional ByVal oCommon As VSACommon = Nothing, Optional ByVal oWindow As Window = Nothing) As String
 
         Dim sReturn As String
 

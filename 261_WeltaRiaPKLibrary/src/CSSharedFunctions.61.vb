@@ -18,7 +18,7 @@ Partial Public Class CSSharedFunctions
     ''' Select to Return 0, so a zero can mean a real zero or a missing window, windowset, question
     ''' or lookup entry. String values from lookups are converted to Single on return.
     ''' </summary>
-    Public Shared Function CustomValue(ByVal FunctionName As String, ByVal oCommon As VSACommon, ByVal oWindow As Window) As Single
+    Public Shared Function CustomValue(ByVal FunctionName As String, Optional ByVal oCommon As VSACommon = Nothing, Optional ByVal oWindow As Window = Nothing) As Single
         Dim NestedFunctionValue As Single
         Dim bOutboundCallSuccessful As Boolean = False
 

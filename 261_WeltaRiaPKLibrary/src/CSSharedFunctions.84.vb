@@ -180,7 +180,7 @@ Partial Public Class CSSharedFunctions
     '* Revision History (Started July 2008)                        *
     '* 07/18/2008 - return a wrapping addon price
     '**********************************************************************
-    Public Shared Function ReturnWrappingAddonPrice(ByVal oWindow As Window, ByVal strQuestionGroup As String, ByVal strQuestion As String, ByVal bCheckVisibility As Boolean)
+    Public Shared Function ReturnWrappingAddonPrice(ByVal oWindow As Window, ByVal strQuestionGroup As String, ByVal strQuestion As String, Optional ByVal bCheckVisibility As Boolean = False)
         Dim oQG As QuestionGroup
         Dim oQ As Question
         Dim sngPrice As Single = 0.0
@@ -238,7 +238,7 @@ Partial Public Class CSSharedFunctions
     '* Revision History (Started July 2008)                        *
     '* 07/18/2008 - return a window addon price
     '**********************************************************************
-    Public Shared Function ReturnWindowAddonPrice(ByVal oWindow As Window, ByVal strQuestionGroup As String, ByVal strQuestion As String, ByVal bCheckVisibility As Boolean)
+    Public Shared Function ReturnWindowAddonPrice(ByVal oWindow As Window, ByVal strQuestionGroup As String, ByVal strQuestion As String, Optional ByVal bCheckVisibility As Boolean = False)
         Dim oQG As QuestionGroup
         Dim oQ As Question
         Dim sngPrice As Single = 0.0
@@ -306,7 +306,7 @@ Partial Public Class CSSharedFunctions
     '* Revision History (Started July 2008)                        *
     '* 07/19/2008 - return a glass object addon price
     '**********************************************************************
-    Public Shared Function ReturnGlassObjectAddonPrice(ByVal oGlassSU As AWindow, ByVal strQuestion As String, ByVal bCheckVisibility As Boolean)
+    Public Shared Function ReturnGlassObjectAddonPrice(ByVal oGlassSU As AWindow, ByVal strQuestion As String, Optional ByVal bCheckVisibility As Boolean = False)
         Dim oG As Glass
         Dim oQ As Question
         Dim strValue As String

@@ -570,7 +570,7 @@ Partial Public Class CSSharedFunctions
     ''' Any piece that is "" or "-" is left out, and Nothing counts as "" in these comparisons.
     ''' When an orientation is given, a Nothing primary description throws at Contains.
     ''' </summary>
-    Public Shared Function BOM_CreatePartDescription(ByVal strPrimaryDescription As String, ByVal strMaterialSpecies As String, ByVal strFinishColor As String, ByVal strSegOrientation As String, ByVal bSegAsTopBottom As Boolean) As String
+    Public Shared Function BOM_CreatePartDescription(ByVal strPrimaryDescription As String, Optional ByVal strMaterialSpecies As String = "", Optional ByVal strFinishColor As String = "", Optional ByVal strSegOrientation As String = "", Optional ByVal bSegAsTopBottom As Boolean = False) As String
         Dim strDesc As String = ""
 
         If (strPrimaryDescription <> "" And strPrimaryDescription <> "-") Then

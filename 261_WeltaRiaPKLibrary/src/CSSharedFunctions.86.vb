@@ -334,7 +334,7 @@ Partial Public Class CSSharedFunctions
     End Function
 
     '****************START ROUTE CODE ASSIGNMENT*****************
-    Public Shared Sub BOM_AddRouteCodes(ByVal oRouteCodeList As ArrayList, ByVal strRouteCodeName As String, ByVal iRouteCodeID As Integer, ByVal iSequence As Integer, ByVal dCapacity As Double)
+    Public Shared Sub BOM_AddRouteCodes(ByVal oRouteCodeList As ArrayList, ByVal strRouteCodeName As String, ByVal iRouteCodeID As Integer, Optional ByVal iSequence As Integer = 0, Optional ByVal dCapacity As Double = 0)
         ' A list that is Nothing is silently ignored.
         If oRouteCodeList IsNot Nothing Then
             Dim oRoutingCodesStruct As New CommonLibrary.Scheduling.Workstation

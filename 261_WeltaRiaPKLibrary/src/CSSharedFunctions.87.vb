@@ -227,7 +227,7 @@ Partial Public Class CSSharedFunctions
     ''' returns the more complete set. A group counts as complete when it has a Head segment
     ''' and, if it has any Side segment, also a Sill segment.
     ''' </summary>
-    Public Shared Function GetConfigurationsCompSegs_ADPTempWorkaround(ByVal oWList As WeltaRia.WindowList, ByVal SortClockwise As Boolean, ByVal UseADPIfAvailable As Boolean, ByVal UseImprovedADPLogic As Boolean) As CompSegment()
+    Public Shared Function GetConfigurationsCompSegs_ADPTempWorkaround(ByVal oWList As WeltaRia.WindowList, Optional ByVal SortClockwise As Boolean = False, Optional ByVal UseADPIfAvailable As Boolean = False, Optional ByVal UseImprovedADPLogic As Boolean = False) As CompSegment()
         Dim SegmentGroup As CompSegment() = Nothing
         Dim SegmentGroupADP As CompSegment() = Nothing
         Dim AdpIsComplete As Boolean = False
@@ -394,9 +394,9 @@ Partial Public Class CSSharedFunctions
 
 #End Region ' Bill of Materials Framework
 
-    Public Shared Sub CreatePartGeoBOM_GetCompSettings(ByVal sSillT As Single, ByVal sLeftSideT As Single, ByVal sHeadT As Single, ByVal sRightSideT As Single, ByVal sSillO As Single, ByVal sLeftSideO As Single, ByVal sHeadO As Single, ByVal sRightSideO As Single, _
-                                               ByVal PolyPointHead As String, ByVal RadGothicHead As String, ByVal PolyClipHead As String, ByVal RectHead As String, ByVal RadQEyeTSide As String, ByVal RadExtEyeSide As String, _
-                                               ByVal PolyTrapTSide As String, ByVal PolyTrapSSide As String, ByVal RadEyeSill As String, ByVal PolyPointSill As String, ByVal RectSill As String, ByVal RadSill As String, ByVal PolyParaHead As String, ByVal PolyParaSill As String, ByRef oCompSettings As CompSettings)
+    Public Shared Sub CreatePartGeoBOM_GetCompSettings(Optional ByVal sSillT As Single = 0, Optional ByVal sLeftSideT As Single = 0, Optional ByVal sHeadT As Single = 0, Optional ByVal sRightSideT As Single = 0, Optional ByVal sSillO As Single = 0, Optional ByVal sLeftSideO As Single = 0, Optional ByVal sHeadO As Single = 0, Optional ByVal sRightSideO As Single = 0, _
+                                               Optional ByVal PolyPointHead As String = "", Optional ByVal RadGothicHead As String = "", Optional ByVal PolyClipHead As String = "", Optional ByVal RectHead As String = "", Optional ByVal RadQEyeTSide As String = "", Optional ByVal RadExtEyeSide As String = "", _
+                                               Optional ByVal PolyTrapTSide As String = "", Optional ByVal PolyTrapSSide As String = "", Optional ByVal RadEyeSill As String = "", Optional ByVal PolyPointSill As String = "", Optional ByVal RectSill As String = "", Optional ByVal RadSill As String = "", Optional ByVal PolyParaHead As String = "", Optional ByVal PolyParaSill As String = "", Optional ByRef oCompSettings As CompSettings = Nothing)
         ' Forwards every argument unchanged and passes 0 for the four trailing parameters of
         ' the longer overload.
         Call CreatePartGeoBOM_GetCompSettings(sSillT, sLeftSideT, sHeadT, sRightSideT, sSillO, sLeftSideO, sHeadO, sRightSideO, _

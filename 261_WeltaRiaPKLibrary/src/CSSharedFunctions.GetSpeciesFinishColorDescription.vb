@@ -9,8 +9,8 @@ Partial Public Class CSSharedFunctions
     Public Shared Function GetSpeciesFinishColorDescription( _
         ByVal oWindow As WeltaRia.Window, _
         ByVal strAssemblyName As String, _
-        ByVal strSurface As String, _
-        ByVal bRunFieldServiceAsOriginallyOrdered As Boolean) As CSSharedFunctions.MilenixSpeciesFinishColorInfo
+        Optional ByVal strSurface As String = "", _
+        Optional ByVal bRunFieldServiceAsOriginallyOrdered As Boolean = False) As CSSharedFunctions.MilenixSpeciesFinishColorInfo
 
         ' Filled only at the end of the same-designation block, so every early exit returns it
         ' unchanged.

@@ -367,7 +367,7 @@ Partial Public Class GrilleRatingScript
                 ' both listed for the visible case.
                 lstInvisAnswers.Add("No")
 
-                WeltaRia.CSSharedFunctions.ValidateInternalAnswers(SourceMull, SourceWindowGroup, Q, lstVisAnswers, lstInvisAnswers)
+                CSSharedFunctions.ValidateInternalAnswers(SourceMull, SourceWindowGroup, Q, lstVisAnswers, lstInvisAnswers)
 
                 'Ensure AnswerIndex is valid
                 MullExtensibleQAFiltering_ValidateQuestion(Q)

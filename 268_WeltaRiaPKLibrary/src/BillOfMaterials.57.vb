@@ -329,11 +329,11 @@ Partial Public Class BillOfMaterials
                                                         strPartID As String, _
                                                         strPartDescription As String, _
                                                         sPartValue As Single, _
-                                                        strColor As String, _
-                                                        strPartType As String, _
-                                                        strProductSequence As String, _
-                                                        ByRef oInstructionList As MultilevelBomInstructionList, _
-                                                        oCustomQuestionList As QuestionList)
+                                                        Optional strColor As String = "", _
+                                                        Optional strPartType As String = "", _
+                                                        Optional strProductSequence As String = "", _
+                                                        Optional ByRef oInstructionList As MultilevelBomInstructionList = Nothing, _
+                                                        Optional oCustomQuestionList As QuestionList = Nothing)
 
         ' Upper bound 10 gives 11 slots. The callee reads them by position, so the order must
         ' stay as below.

@@ -152,7 +152,7 @@ Partial Public Class BillOfMaterials
     ''' matching sash, panel or mull name replaces the label passed in from above. Other assemblies
     ''' inherit the label passed in.
     ''' </summary>
-    Private Sub AddParentLabelsOnSubAssemblies(ByVal Common As VSACommon, ByVal oAssembly As MultilevelBom, ByVal strValue As String)
+    Private Sub AddParentLabelsOnSubAssemblies(ByVal Common As VSACommon, ByVal oAssembly As MultilevelBom, Optional ByVal strValue As String = "")
         'This adds a Parent Label instruction to all components of a unit.  Meaning, the subassemblies and parts directly underneath the subassemblies.
         'These cut parts are in no particular order though.  For example, for a panel, the order seen is: Panel Cut Parts, Panel Sash Stile assemblies, Panel Hardware
         If Not (Common.Windows(0).SeriesName = "Forgent Series" _

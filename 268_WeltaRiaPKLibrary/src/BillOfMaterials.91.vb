@@ -7,7 +7,7 @@ Partial Public Class BillOfMaterials
     ''' passes the node and its own Cart Name to AddAssembyInstructionToAllSubassemblies. A node
     ''' that no rule matches keeps whatever Cart Name it already has.
     ''' </summary>
-    Private Sub AddCartNamesOnSubAssemblies(ByVal Common As VSACommon, ByVal oWindow As AWindow, ByVal oAssembly As CommonLibrary.MultilevelBom, ByVal strValue As String)
+    Private Sub AddCartNamesOnSubAssemblies(ByVal Common As VSACommon, ByVal oWindow As AWindow, ByVal oAssembly As CommonLibrary.MultilevelBom, Optional ByVal strValue As String = "")
         ' Any other series returns before anything is changed, including the final pass over
         ' Common.MultiLevelBOM.
         If Not (oWindow.SeriesName = "Forgent Series" Or oWindow.SeriesName = "Teutonic Series") Then Exit Sub

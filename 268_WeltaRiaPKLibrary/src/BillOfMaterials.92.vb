@@ -33,7 +33,7 @@ Partial Public Class BillOfMaterials
     ''' subassemblies; deeper levels are not visited. Name tests use Contains, which is
     ''' case-sensitive.
     ''' </summary>
-    Private Sub AddHinging_UnitLocationIDOnSubAssemblies(ByVal Common As WeltaRia.VSACommon, ByVal oAssembly As TormeVex.MultilevelBom, ByVal strValue As String)
+    Private Sub AddHinging_UnitLocationIDOnSubAssemblies(ByVal Common As WeltaRia.VSACommon, ByVal oAssembly As TormeVex.MultilevelBom, Optional ByVal strValue As String = "")
         Dim oBOMSubAssembly As TormeVex.MultilevelBom
         Dim oBOMSubAssemblyInner As TormeVex.MultilevelBom
         Dim oBomInnerSubassembly1 As TormeVex.MultilevelBom
@@ -97,7 +97,7 @@ Partial Public Class BillOfMaterials
     ''' Recurses through every subassembly. The series test is repeated at each level and reads only
     ''' the first window, so Windows must hold at least one entry.
     ''' </summary>
-    Private Sub AddPaintShopReleaseViewOnSubAssemblies(ByVal Common As WeltaRia.VSACommon, ByVal oAssembly As TormeVex.MultilevelBom, ByVal strValue As String)
+    Private Sub AddPaintShopReleaseViewOnSubAssemblies(ByVal Common As WeltaRia.VSACommon, ByVal oAssembly As TormeVex.MultilevelBom, Optional ByVal strValue As String = "")
 
         'This method should only be called for forgent orders.
         'The forgent will have the LHS/RHS product info at the same place the final design info would be.
@@ -155,7 +155,7 @@ Partial Public Class BillOfMaterials
     ''' Labels each direct subassembly with a parent name, plus the two levels below it where no
     ''' label exists yet.
     ''' </summary>
-    Private Sub AddParentLabelsBradedorCasements(ByVal Common As WeltaRia.VSACommon, ByVal oWindow As WeltaRia.AWindow, ByVal oAssembly As TormeVex.MultilevelBom, ByVal strValue As String)
+    Private Sub AddParentLabelsBradedorCasements(ByVal Common As WeltaRia.VSACommon, ByVal oWindow As WeltaRia.AWindow, ByVal oAssembly As TormeVex.MultilevelBom, Optional ByVal strValue As String = "")
 
         Dim strProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", Nothing, oWindow)
 

@@ -20,7 +20,7 @@ Public MustInherit Class AGarageDoorParametric
         AutoCalculateShape = False
     End Sub
 
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
 
         Dim oALADPLayers As New System.Collections.ArrayList
         ' Draws an offset copy of this shape using ImageOffsetSettings, not the cells themselves.

@@ -118,5 +118,56 @@ namespace TormeVex
                 return 0f;
             return whole < 0f ? whole - numerator / denominator : whole + numerator / denominator;
         }
+
+        /// <summary>
+        /// A value as users write it: rounded to a multiple of tolerance (1/64 by default), then the
+        /// whole number and the reduced fraction ("36 1/2", "1/4", "36"; "-2 1/2" below zero).
+        /// </summary>
+        public static string ConvertDecimalToFraction(double value, double tolerance = 0.015625, RoundDirection direction = RoundDirection.Nearest)
+        {
+            if (tolerance <= 0)
+                tolerance = 0.015625;
+            double rounded = Round(value, tolerance, direction);
+            bool negative = rounded < 0;
+            double magnitude = Math.Abs(rounded);
+            long whole = (long)Math.Floor(magnitude + 1e-9);
+            double rest = magnitude - whole;
+            // The fraction in the smallest power-of-two denominator the tolerance allows.
+            long denominator = 1;
+            while (denominator < 1024 && Math.Abs(rest * denominator - Math.Round(rest * denominator)) > 1e-6)
+                denominator *= 2;
+            long numerator = (long)Math.Round(rest * denominator);
+            if (numerator == denominator)
+            {
+                whole++;
+                numerator = 0;
+            }
+            string text;
+            if (numerator == 0)
+                text = whole.ToString(CultureInfo.InvariantCulture);
+            else if (whole == 0)
+                text = numerator + "/" + denominator;
+            else
+                text = whole + " " + numerator + "/" + denominator;
+            return negative && (whole != 0 || numerator != 0) ? "-" + text : text;
+        }
+
+        /// <summary>True when the two values differ by less than the tolerance.</summary>
+        public static bool EqualWithinTolerance(double value1, double value2, double tolerance)
+        {
+            return Math.Abs(value1 - value2) < tolerance;
+        }
+
+        /// <summary>True when the two values agree to five decimals.</summary>
+        public static bool EqualWithinFiveDecimals(double value1, double value2)
+        {
+            return EqualWithinTolerance(value1, value2, 0.00001);
+        }
+
+        /// <summary>True when the ranges start1..end1 and start2..end2 share more than a point.</summary>
+        public static bool RangesOverlap(double start1, double end1, double start2, double end2)
+        {
+            return Math.Min(start1, end1) < Math.Max(start2, end2) && Math.Min(start2, end2) < Math.Max(start1, end1);
+        }
     }
 }

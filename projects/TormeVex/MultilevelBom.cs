@@ -15,6 +15,13 @@ namespace TormeVex
             Value = 1;
         }
 
+        /// <summary>An assembly of that name, used that many times by its parent.</summary>
+        public MultilevelBom(string Name, double Value) : this()
+        {
+            this.Name = Name;
+            this.Value = Value;
+        }
+
         public string Name { get; set; }
 
         public double Value { get; set; }
@@ -25,5 +32,33 @@ namespace TormeVex
         public BomAssemblyTypes BomAssemblyType { get; set; }
 
         public MultilevelBomPartList Parts { get; set; }
+
+        // What the assembly is, and how it is made, stored and scheduled.
+        public string Description { get; set; }
+        public string PartNumber { get; set; }
+        public string Group { get; set; }
+        public string Machine { get; set; }
+        public string RouteCode { get; set; }
+        public string WarehouseLocation { get; set; }
+        public string LotNumber { get; set; }
+        public string LotNumber2 { get; set; }
+        public string ScriptHistory { get; set; }
+        public int DrawingReferenceID { get; set; }
+        public bool Exist { get; set; }
+        public bool NewLot { get; set; }
+        public bool Rush { get; set; }
+        public bool SpecialOrder { get; set; }
+
+        /// <summary>The assembly's instructions (name and value).</summary>
+        public MultilevelBomInstructionList Instructions { get; set; } = new MultilevelBomInstructionList();
+
+        /// <summary>The workstations (Scheduling.Workstation) the assembly is routed through, in order.</summary>
+        public System.Collections.ArrayList Routing { get; set; } = new System.Collections.ArrayList();
+
+        /// <summary>Adds an instruction of that name and value to the assembly.</summary>
+        public void AddMultiLevelInstruction(string Name, object Value)
+        {
+            Instructions.Add(new MultilevelBomInstruction(Name, Value));
+        }
     }
 }

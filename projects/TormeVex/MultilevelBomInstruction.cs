@@ -12,8 +12,16 @@ namespace TormeVex
             this.Value = Value;
         }
 
+        /// <summary>An instruction whose value is read as that kind (a cut length, a radius...).</summary>
+        public MultilevelBomInstruction(string Name, object Value, InstructionTypes InstructionType) : this(Name, Value)
+        {
+            this.InstructionType = InstructionType;
+        }
+
         public string Name { get; set; }
 
         public object Value { get; set; }
+
+        public InstructionTypes InstructionType { get; set; }
     }
 }

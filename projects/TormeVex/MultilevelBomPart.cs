@@ -20,5 +20,14 @@ namespace TormeVex
         public bool SpecialOrder { get; set; }
 
         public MultilevelBomInstructionList Instructions { get; set; }
+
+        // What the part is, and how it is made or bought.
+        public string Description { get; set; }
+        public string Machine { get; set; }
+        public string WorkCenter { get; set; }
+        public string LotNumber { get; set; }
+        public bool NewLot { get; set; }
+        public bool Purchased { get; set; }
+        public bool IsReplacement { get; set; }
     }
 }

@@ -81,5 +81,13 @@ namespace WeltaRia
         {
             return Clone(DataAccess);
         }
+
+        /// <summary>The unit the grille application is on.</summary>
+        public AWindow window { get; set; }
+
+        /// <summary>Runs when a question of the grille application changes; a PK grille application answers those that follow.</summary>
+        public virtual void QuestionChangeLogic(Question ChangedQuestion, Question OriginalQuestion)
+        {
+        }
     }
 }

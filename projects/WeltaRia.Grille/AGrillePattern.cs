@@ -72,5 +72,14 @@ namespace WeltaRia
         {
             return Clone(DataAccess);
         }
+
+        /// <summary>The bars the pattern lays out, and the glass it lays them over.</summary>
+        public GrilleBarList GrilleBars { get; set; } = new GrilleBarList();
+        public List<Glass> glass { get; set; } = new List<Glass>();
+
+        /// <summary>Draws the pattern; a PK grille pattern draws its bars.</summary>
+        public virtual void DrawMe()
+        {
+        }
     }
 }

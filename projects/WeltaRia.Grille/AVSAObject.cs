@@ -78,5 +78,38 @@ namespace WeltaRia
             question.CurrentAnswer = answer;
             question.AnsweredBy = answeredBy;
         }
+
+        /// <summary>A pricing attribute of the object's data access (see IDataAccess.LookupPricingAttr).</summary>
+        public float LookupPricingAttr(string PriceCode, string PriceGroup, string Attr1, string Attr2)
+        {
+            return DataAccess.LookupPricingAttr(PriceCode, PriceGroup, Attr1, Attr2);
+        }
+
+        public float LookupPricingAttr(string PriceCode, string PriceGroup, string Attr1, string Attr2, int priceBook)
+        {
+            return DataAccess.LookupPricingAttr(PriceCode, PriceGroup, Attr1, Attr2, priceBook);
+        }
+
+        /// <summary>A pricing dimension of the object's data access (see IDataAccess.LookupPricingDim).</summary>
+        public float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode, int priceBook)
+        {
+            return DataAccess.LookupPricingDim(PriceCode, PriceGroup, Width, Height, ref ReturnCode, priceBook);
+        }
+
+        public string LookupDimAttr(string Code, string Group, float Width, float Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode)
+        {
+            return DataAccess.LookupDimAttr(Code, Group, Width, Height, ref ReturnCode);
+        }
+
+        /// <summary>An attribute of table Group, found by its three keys.</summary>
+        public string LookupAttribute(string Group, string Attr1, string Attr2, string Attr3)
+        {
+            return DataAccess.LookupAttribute(Attr1, Attr2, Attr3, Group);
+        }
+
+        public int GetLeadTimeCodeValue(string LeadTimeCode)
+        {
+            return DataAccess.GetLeadTimeCodeValue(LeadTimeCode);
+        }
     }
 }

@@ -1,12 +1,34 @@
+using System;
+
 namespace WeltaRia
 {
     /// <summary>
     /// The base of every PK library class in a PK library DLL; the class factory caches the classes
-    /// that derive from it directly.
+    /// that derive from it directly. Like every PK script object it reads the library object's
+    /// data access, settings and property bag.
     /// </summary>
-    public abstract class AVSAPKLibrary
+    public abstract class AVSAPKLibrary : AVSAObject
     {
-        /// <summary>The PK library object whose data access and settings the class reads.</summary>
-        public AVSALibrary LibraryObject { get; set; }
+        /// <summary>
+        /// The value rounded to a multiple of tolerance (a tolerance of 0 or less rounds to a whole
+        /// number): up or down when the direction says so, else to the nearest, halves away from zero.
+        /// </summary>
+        public double Round(double Value, double Tolerance, RoundingDirections Direction)
+        {
+            if (Tolerance <= 0)
+                Tolerance = 1;
+            double steps = Value / Tolerance;
+            string name = Direction.ToString().ToLowerInvariant();
+            double rounded;
+            if (name == "up" || name == "roundup" || name == "ralwaysup" || name == "kup")
+                rounded = Math.Ceiling(steps);
+            else if (name == "down")
+                rounded = Math.Floor(steps);
+            else if (name == "norounding")
+                return Value;
+            else
+                rounded = Math.Round(steps, MidpointRounding.AwayFromZero);
+            return rounded * Tolerance;
+        }
     }
 }

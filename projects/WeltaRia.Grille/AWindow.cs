@@ -62,7 +62,7 @@ namespace WeltaRia
         {
         }
 
-        public List<ASubUnit> SubUnits { get; } = new List<ASubUnit>();
+        public SubUnitList SubUnits { get; } = new SubUnitList();
 
         public int SeriesID { get; set; }
 
@@ -143,6 +143,216 @@ namespace WeltaRia
         /// <summary>Lets the PK window react to a change of its answers; a PK class adds its own.</summary>
         public virtual void TrackQuestionChange()
         {
+        }
+
+        // The unit's place in the drawing, in inches: EndX and EndY follow from the start and size.
+        public float StartX { get; set; }
+        public float StartY { get; set; }
+        public float Width { get; set; }
+        public float Height { get; set; }
+
+        public float EndX
+        {
+            get { return StartX + Width; }
+            set { Width = value - StartX; }
+        }
+
+        public float EndY
+        {
+            get { return StartY + Height; }
+            set { Height = value - StartY; }
+        }
+
+        public string SeriesName { get; set; }
+        public string SeriesDisplayName { get; set; }
+        public string ProductTypeDisplayName { get; set; }
+        public string BaseProductTypeDisplayName { get; set; }
+        public string ShapeDisplayName { get; set; }
+        public string ProductConfigurationDisplayName { get; set; }
+        public string SubUnitName { get; set; }
+        public string SubUnitDisplayName { get; set; }
+        public string ProductCode { get; set; }
+        public string ShortDescription { get; set; }
+        public string Subline { get; set; }
+
+        /// <summary>The unit's mark on the drawing and in descriptions ("A", "B"...).</summary>
+        public string VisualIndicator { get; set; }
+
+        public WindowTypes Shape { get; set; }
+
+        /// <summary>The unit's shape, as its window type.</summary>
+        public WindowTypes WindowType
+        {
+            get { return Shape; }
+            set { Shape = value; }
+        }
+
+        /// <summary>True when the unit is a rectangle.</summary>
+        public bool Rectangle
+        {
+            get { return Shape == WindowTypes.Rectangle; }
+        }
+
+        public ProductTypes ProductType { get; set; }
+        public ProductTypes BaseProductType { get; set; }
+        public ProductConfigurations ProductConfiguration { get; set; }
+        public SubUnitTypes SubUnitType { get; set; }
+        public FacingTypes Facing { get; set; }
+        public StandardWindowLocations WindowLocation { get; set; }
+        public WindowTemplates CurrentTemplates { get; set; }
+
+        public int BackendID { get; set; }
+        public int NumberOfUnits { get; set; }
+        public int LeadTime { get; set; }
+        public int PurchasingLeadTime { get; set; }
+
+        /// <summary>The unit this sub-unit belongs to; Nothing for a unit.</summary>
+        public AWindow ParentWindow { get; set; }
+
+        /// <summary>The unit this sub-unit belongs to (ParentWindow).</summary>
+        public AWindow Parent
+        {
+            get { return ParentWindow; }
+        }
+
+        public AVSACommon ParentCommon { get; set; }
+        public AVSAWrapping ParentWrapping { get; set; }
+
+        /// <summary>The window group of the unit's window set.</summary>
+        public AWindowGroup GetWindowGroup()
+        {
+            AWindow unit = this;
+            while (unit.ParentWindow != null)
+                unit = unit.ParentWindow;
+            return unit.ParentWindowset == null ? null : unit.ParentWindowset.ParentWindowGroup;
+        }
+
+        /// <summary>The unit's advanced drawing parametric (a PK library object), when it has one.</summary>
+        public object ADP { get; set; }
+
+        /// <summary>What the unit draws.</summary>
+        public ZALDETIA.Controls.RenderControl.Primes.PrimeContainer oPC { get; set; } = new ZALDETIA.Controls.RenderControl.Primes.PrimeContainer();
+
+        /// <summary>The unit's bill of materials, assembly by assembly.</summary>
+        public MultilevelBomList MultiLevelBOM { get; set; } = new MultilevelBomList();
+
+        public System.Data.DataTable BOMConditionsDataTable { get; set; }
+        public Question ModelQuestion { get; set; }
+
+        public PerformanceRatingValueList PerformanceRatingValues { get; set; } = new PerformanceRatingValueList();
+        public LimitationList LimitationErrors { get; set; } = new LimitationList();
+
+        // The mulls on each side of the unit, and the first of each.
+        public MullList LeftMulls { get; set; } = new MullList();
+        public MullList RightMulls { get; set; } = new MullList();
+        public MullList TopMulls { get; set; } = new MullList();
+        public MullList BottomMulls { get; set; } = new MullList();
+
+        public Mull LeftMull { get { return LeftMulls.Count > 0 ? LeftMulls[0] : null; } }
+        public Mull RightMull { get { return RightMulls.Count > 0 ? RightMulls[0] : null; } }
+        public Mull TopMull { get { return TopMulls.Count > 0 ? TopMulls[0] : null; } }
+        public Mull BottomMull { get { return BottomMulls.Count > 0 ? BottomMulls[0] : null; } }
+
+        // The units mulled to each side: those across the side's mulls.
+        public WindowList GetWindowsMulledToLeft()
+        {
+            return MulledWindows(LeftMulls, m => m.LeftWindows);
+        }
+
+        public WindowList GetWindowsMulledToRight()
+        {
+            return MulledWindows(RightMulls, m => m.RightWindows);
+        }
+
+        public WindowList GetWindowsMulledToTop()
+        {
+            return MulledWindows(TopMulls, m => m.TopWindows);
+        }
+
+        public WindowList GetWindowsMulledToBottom()
+        {
+            return MulledWindows(BottomMulls, m => m.BottomWindows);
+        }
+
+        private WindowList MulledWindows(MullList mulls, Func<Mull, WindowList> across)
+        {
+            WindowList windows = new WindowList();
+            foreach (Mull mull in mulls)
+                foreach (AWindow window in across(mull))
+                    if (window != this && !windows.Contains(window))
+                        windows.Add(window);
+            return windows;
+        }
+
+        /// <summary>The unit's grille pattern, or that of the unit it belongs to.</summary>
+        public AGrillePattern GetGrillePatternFromThisOrParent()
+        {
+            if (Grillepattern != null || ParentWindow == null)
+                return Grillepattern;
+            return ParentWindow.GetGrillePatternFromThisOrParent();
+        }
+
+        /// <summary>Sets Found to the unit's dimension of that name; false, and Found unchanged, when it has none.</summary>
+        public bool FindDimension(string Name, ref Dimension Found)
+        {
+            Dimension dimension = Dimensions == null ? null : Dimensions[Name];
+            if (dimension == null)
+                return false;
+            Found = dimension;
+            return true;
+        }
+
+        /// <summary>Sets the value of the unit's dimension of that name.</summary>
+        public void SetDimensionValue(string Name, float Value)
+        {
+            Dimensions.SetDimensionValue(Name, Value);
+        }
+
+        /// <summary>Runs when a dimension of the unit changes; a PK unit class answers the dimensions that follow from it.</summary>
+        public virtual void DimensionChangeLogic(Dimension ChangedDimension, Dimension OriginalDimension)
+        {
+        }
+
+        /// <summary>The backend name of the current answer of a question of the unit; "" when the group, question or answer is missing.</summary>
+        public string GetQuestionCurrentBackEndValue(string GroupName, string QuestionName)
+        {
+            QuestionGroup group = QuestionGroups == null ? null : QuestionGroups[GroupName];
+            Question question = group == null ? null : group.Questions[QuestionName];
+            if (question == null || question.CurrentAnswer == null)
+                return string.Empty;
+            return question.CurrentAnswer.BackendName;
+        }
+
+        /// <summary>Sets Group and Found to the group and question of those IDs (as text); false when the unit has none.</summary>
+        public bool FindQuestion(string GroupID, string QuestionID, ref QuestionGroup Group, ref Question Found)
+        {
+            if (QuestionGroups == null)
+                return false;
+            foreach (QuestionGroup group in QuestionGroups)
+            {
+                if (!string.Equals(group.ID.ToString(), GroupID, StringComparison.OrdinalIgnoreCase))
+                    continue;
+                foreach (Question question in group.Questions)
+                {
+                    if (string.Equals(question.QuestionID.ToString(), QuestionID, StringComparison.OrdinalIgnoreCase))
+                    {
+                        Group = group;
+                        Found = question;
+                        return true;
+                    }
+                }
+            }
+            return false;
+        }
+
+        /// <summary>The unit's sub-units whose names contain the text.</summary>
+        public WindowList FindSubUnits(string NameContains)
+        {
+            WindowList found = new WindowList();
+            foreach (AWindow subUnit in SubUnits)
+                if (subUnit.SubUnitName != null && subUnit.SubUnitName.IndexOf(NameContains, StringComparison.OrdinalIgnoreCase) >= 0)
+                    found.Add(subUnit);
+            return found;
         }
     }
 }

@@ -53,5 +53,24 @@ namespace WeltaRia
         public string CommentRoomField { get; set; }
 
         public CalculateStartYsVersions CalculateStartYsVersion { get; set; }
+
+        public Guid ID { get; set; } = Guid.NewGuid();
+        public int Quantity { get; set; } = 1;
+        public bool GrowSize { get; set; }
+        public bool StartYCalculationsPKManaged { get; set; }
+        public TipToTipTypes TipToTipType { get; set; }
+        public string ShortDescription { get; set; }
+
+        /// <summary>The mulls between the group's window sets.</summary>
+        public MullList mulls { get; set; } = new MullList();
+
+        /// <summary>The line items a PK library adds to the group (their own commons).</summary>
+        public List<AVSACommon> AdditionalLines { get; set; } = new List<AVSACommon>();
+
+        /// <summary>The name and value pairs the group reports (descriptions...).</summary>
+        public TormeVex.NameValue.clsNameValueList ReportValues { get; set; } = new TormeVex.NameValue.clsNameValueList();
+
+        /// <summary>The group's advanced drawing parametric (a PK library object), when it has one.</summary>
+        public object ADP { get; set; }
     }
 }

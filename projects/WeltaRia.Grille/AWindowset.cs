@@ -99,5 +99,56 @@ namespace WeltaRia
             copy.DataAccess = dataAccess;
             return copy;
         }
+
+        // The window set's place in the drawing, in inches.
+        public float StartX { get; set; }
+        public float StartY { get; set; }
+        public float Width { get; set; }
+        public float Height { get; set; }
+
+        public int NumberWide { get; set; }
+        public int NumberHigh { get; set; }
+        public bool GrowSize { get; set; }
+        public bool AlwaysMirrorMulls { get; set; }
+        public int BackendID { get; set; }
+        public string ShortDescription { get; set; }
+
+        /// <summary>The commons (line items) the window set's units are priced in.</summary>
+        public List<AVSACommon> ParentCommon { get; set; } = new List<AVSACommon>();
+
+        /// <summary>The mulls between the window set's units, and those on each side of it.</summary>
+        public MullList mulls { get; set; } = new MullList();
+        public MullList LeftMulls { get; set; } = new MullList();
+        public MullList RightMulls { get; set; } = new MullList();
+        public MullList TopMulls { get; set; } = new MullList();
+        public MullList BottomMulls { get; set; } = new MullList();
+
+        public Mull LeftMull { get { return LeftMulls.Count > 0 ? LeftMulls[0] : null; } }
+        public Mull RightMull { get { return RightMulls.Count > 0 ? RightMulls[0] : null; } }
+        public Mull TopMull { get { return TopMulls.Count > 0 ? TopMulls[0] : null; } }
+        public Mull BottomMull { get { return BottomMulls.Count > 0 ? BottomMulls[0] : null; } }
+
+        /// <summary>The units by row and column.</summary>
+        public WindowGrid WindowsGrid { get; set; } = new WindowGrid();
+
+        /// <summary>The sub-units of all the window set's units.</summary>
+        public WindowList SubUnits
+        {
+            get
+            {
+                WindowList subUnits = new WindowList();
+                foreach (AWindow window in Windows)
+                    subUnits.AddRange(window.SubUnits);
+                return subUnits;
+            }
+        }
+
+        /// <summary>The window set's advanced drawing parametric (a PK library object), when it has one.</summary>
+        public object ADP { get; set; }
+
+        public void SetDimensionValue(string Name, float Value)
+        {
+            Dimensions.SetDimensionValue(Name, Value);
+        }
     }
 }

@@ -9,5 +9,42 @@ namespace WeltaRia
         {
             return (AnswerInt)Find(a => a is AnswerInt && ((AnswerInt)a).IntID == id);
         }
+
+        /// <summary>The answer of that backend name; Nothing when there is none.</summary>
+        public Answer this[string BackendName]
+        {
+            get { return Find(a => a.BackendName == BackendName); }
+        }
+
+        /// <summary>Shows or hides the answers of those backend names.</summary>
+        public void SetVisible(bool Visible, params string[] BackendNames)
+        {
+            foreach (string name in BackendNames)
+            {
+                Answer answer = this[name];
+                if (answer != null)
+                    answer.Visible = Visible;
+            }
+        }
+
+        public void HideAllAnswers()
+        {
+            ForEach(a => a.Visible = false);
+        }
+
+        public void ShowAllAnswers()
+        {
+            ForEach(a => a.Visible = true);
+        }
+
+        public List<Answer> GetVisibleAnswers()
+        {
+            return FindAll(a => a.Visible);
+        }
+
+        public int VisibleAnswerCount
+        {
+            get { return FindAll(a => a.Visible).Count; }
+        }
     }
 }

@@ -4,6 +4,27 @@ namespace WeltaRia
     public enum CommonLogicValues
     {
         None,
-        Empty
+        Empty,
+        AlwaysOn,
+        Call,
+        DoNotSet,
+        Enabled,
+        Hidden,
+        Hide,
+        Individual_Actual,
+        IsLineItem,
+        IsRequiredValue,
+        NotOnPath,
+        Qex,
+        ReadOnly,
+        Required,
+        Show,
+        Shown,
+        ShowOnlyWhenDifferent,
+        txLogicFalse,
+        Unknown,
+        User,
+        Visibility_Executed,
+        Visible
     }
 }

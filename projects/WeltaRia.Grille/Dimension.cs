@@ -8,62 +8,39 @@ using TormeVex.ProductGroups;
 
 namespace WeltaRia
 {
-    public class Dimension : TormeVex.ProductGroups.ProductGroupInterface, IInfoLinkEntity
+    public class Dimension : Question
     {
-        public string BackendName { get; set; }
 
-        public string DisplayName { get; set; }
 
         public float Value { get; set; }
 
         public Guid DimensionID { get; set; }
 
-        public bool Visible { get; set; }
 
-        public QuestionTypes QuestionType { get; set; }
 
-        public AnsweredBy AnsweredBy { get; set; }
 
-        public TormeVex.ProductGroups.clsProductGroup ActiveProductGroup { get; set; }
 
-        public FilteringTypes FilterType { get; set; }
 
         public MeasurementTypes MeasurementKind { get; set; }
 
-        public bool DefinesStandard { get; set; }
 
         public int Order { get; set; }
 
         public bool ConvertUOM { get; set; }
 
-        public bool Locked { get; set; }
 
-        public WeltaRia.CommonLogicValues CommonLogicValue { get; set; }
 
-        public bool IncludeInAttributeDisplay { get; set; }
 
-        public bool CheckConsistency { get; set; }
 
-        public bool InconsistencyCheckLocked { get; set; }
 
-        public bool RequireAllUnitsInWindowSetSelected { get; set; }
 
-        public StopTypeEnum UnansweredStopType { get; set; }
 
         public bool ShowAlternateUOM { get; set; }
 
-        public AnswerList Answers { get; set; } = new AnswerList();
 
-        public Answer CurrentAnswer { get; set; }
 
-        public string CurrentAnswerBackendName
-        {
-            get { return CurrentAnswer == null ? null : CurrentAnswer.BackendName; }
-        }
 
-        public string PreferredAnswer { get; set; }
 
-        public string PreferredAnswerValue { get; set; }
 
         /// <summary>Answers the dimension and records who answered it.</summary>
         public void SetCurrentAnswerAndAnsweredBy(Answer answer, AnsweredBy answeredBy)
@@ -83,18 +60,49 @@ namespace WeltaRia
         }
 
         /// <summary>The preferred answer: the answer of the preferred name, else the preferred value; false when there is none.</summary>
-        public bool GetPreferredAnswer(out Answer answer, out string stringValue, out float floatValue)
+
+
+
+
+
+        /// <summary>The dimensions every unit or window set may carry under a reserved name.</summary>
+        public enum ReservedDimensionTypes
         {
-            answer = string.IsNullOrEmpty(PreferredAnswer) ? null : Answers.Find(a => a.BackendName == PreferredAnswer);
-            stringValue = PreferredAnswerValue ?? PreferredAnswer;
-            float.TryParse(PreferredAnswerValue, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out floatValue);
-            return answer != null || !string.IsNullOrEmpty(PreferredAnswer);
+            UnDetermined,
+            FrameHead,
+            FrameShortSide,
+            FrameRadius,
+            OverallFrameHead,
+            OverallFrameShortSide,
+            OverallFrameRadius,
+            TipToTipFrameHead,
+            TipToTipFrameShortSide,
+            TipToTipFrameRadius,
+            TipToTipStartX,
+            TipToTipStartY,
+            TipToTipWidth,
+            TipToTipHeight
         }
 
-        public string InfoLinkURL { get; set; }
+        /// <summary>The names of the reserved dimensions: the words of the type ("Frame Short Side").</summary>
+        public static class ReservedDimensionNames
+        {
+            public static string ApplyReservedDimensionName(ReservedDimensionTypes DimensionType)
+            {
+                return System.Text.RegularExpressions.Regex.Replace(DimensionType.ToString(), "(?<=[a-z])(?=[A-Z])|(?<=To)(?=[A-Z])", " ");
+            }
 
-        public string InfoLinkToolTipMessage { get; set; }
+            /// <summary>The reserved name for a unit of that shape.</summary>
+            public static string ApplyReservedDimensionName(WindowTypes Shape, ReservedDimensionTypes DimensionType)
+            {
+                return ApplyReservedDimensionName(DimensionType);
+            }
 
-        public string InfoLinkIconURL { get; set; }
+            /// <summary>The reserved name for a window set measured tip to tip that way.</summary>
+            public static string ApplyReservedDimensionName(TipToTipTypes TipToTipType, ReservedDimensionTypes DimensionType)
+            {
+                return ApplyReservedDimensionName(DimensionType);
+            }
+        }
     }
 }

@@ -37,5 +37,20 @@ namespace WeltaRia
         {
             get { return Find(d => d.DimensionID == id); }
         }
+
+        /// <summary>The value of the dimension of that name; 0 when there is none.</summary>
+        public float GetDimensionValue(string BackendName)
+        {
+            Dimension dimension = this[BackendName];
+            return dimension == null ? 0f : dimension.Value;
+        }
+
+        /// <summary>Sets the value of the dimension of that name, when there is one.</summary>
+        public void SetDimensionValue(string BackendName, float Value)
+        {
+            Dimension dimension = this[BackendName];
+            if (dimension != null)
+                dimension.Value = Value;
+        }
     }
 }

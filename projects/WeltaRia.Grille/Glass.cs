@@ -25,5 +25,12 @@ namespace WeltaRia
         public float DOStartY { get; set; }
         public float DOWidth { get; set; }
         public float DOHeight { get; set; }
+
+        public WindowTypes GlassShape { get; set; }
+        public FacingTypes GlassFacing { get; set; }
+        public int GlassNumber { get; set; }
+
+        /// <summary>False when the glass is not drawn.</summary>
+        public bool DrawOrNot { get; set; } = true;
     }
 }

@@ -32,5 +32,27 @@ namespace WeltaRia.Data
 
         /// <summary>The wrapping class of the wrap ID, which a window group mulls with.</summary>
         object GetMullWindowGroupClass(int WrapID);
+
+        /// <summary>The PK's version, and the folders of the PK and of the program.</summary>
+        int PKVersion { get; }
+        string PKPath { get; }
+        string ConfiguratorPath { get; }
+        SQLConnectionType DataAccessSQLConnectionType { get; }
+
+        /// <summary>The value of a pricing attribute row (code, table, two keys), in a price book.</summary>
+        float LookupPricingAttr(string PriceCode, string PriceGroup, string Attr1, string Attr2);
+        float LookupPricingAttr(string PriceCode, string PriceGroup, string Attr1, string Attr2, int priceBook);
+
+        /// <summary>The price of a pricing dimension table row for a width and height; ReturnCode tells how it matched.</summary>
+        float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, ref PricingReturnCodes ReturnCode, int priceBook);
+
+        /// <summary>The attribute of a dimension table row for a width and height.</summary>
+        string LookupDimAttr(string Code, string Group, float Width, float Height, ref PricingReturnCodes ReturnCode);
+
+        /// <summary>The value of an attribute row of a table.</summary>
+        string LookupAttribute(string Attr1, string Attr2, string Attr3, string Group);
+
+        /// <summary>The days of a lead time code.</summary>
+        int GetLeadTimeCodeValue(string LeadTimeCode);
     }
 }

@@ -3,5 +3,9 @@ namespace WeltaRia
     /// <summary>A segment of a unit's outline: a line or an arc.</summary>
     public interface ISegment
     {
+        SegmentTypes SegmentType { get; }
+        Point GetStartPoint();
+        Point GetEndPoint();
+        float Length { get; }
     }
 }

@@ -3,5 +3,9 @@ namespace WeltaRia
     /// <summary>The kinds of limitation value.</summary>
     public enum LimitationTypes
     {
+        accessory,
+        Information,
+        NumericMinMax,
+        Window
     }
 }

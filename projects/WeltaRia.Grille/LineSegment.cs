@@ -1,6 +1,8 @@
+using System;
+
 namespace WeltaRia
 {
-    public class LineSegment
+    public class LineSegment : ISegment
     {
         public float StartX { get; set; }
         public float StartY { get; set; }
@@ -13,6 +15,26 @@ namespace WeltaRia
             this.StartY = StartY;
             this.EndX = EndX;
             this.EndY = EndY;
+        }
+
+        public SegmentTypes SegmentType
+        {
+            get { return SegmentTypes.Line; }
+        }
+
+        public Point GetStartPoint()
+        {
+            return new Point(StartX, StartY);
+        }
+
+        public Point GetEndPoint()
+        {
+            return new Point(EndX, EndY);
+        }
+
+        public float Length
+        {
+            get { return (float)Math.Sqrt((EndX - StartX) * (EndX - StartX) + (EndY - StartY) * (EndY - StartY)); }
         }
     }
 }

@@ -5,6 +5,16 @@ namespace WeltaRia
     {
         Deck,
         Vertical,
-        Horizontal
+        Horizontal,
+        AlongStartEndAxis,
+        AlongTopBottomAxis,
+        cVertical,
+        eVertical,
+        moHorizontal,
+        moVertical,
+        None,
+        Parallel,
+        pkOrientationHorizontal,
+        VerticalMull
     }
 }

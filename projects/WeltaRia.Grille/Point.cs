@@ -15,5 +15,11 @@ namespace WeltaRia
             this.X = X;
             this.Y = Y;
         }
+
+        /// <summary>The point as the drawing API takes it.</summary>
+        public static implicit operator System.Drawing.PointF(Point Source)
+        {
+            return Source == null ? System.Drawing.PointF.Empty : new System.Drawing.PointF(Source.X, Source.Y);
+        }
     }
 }

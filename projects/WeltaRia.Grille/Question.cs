@@ -117,5 +117,66 @@ namespace WeltaRia
         }
 
         public string InfoLinkToolTipMessage { get; set; }
+
+        /// <summary>How the question is locked across the units of the line item.</summary>
+        public CommonLock CommonLocked { get; set; }
+
+        /// <summary>True once the program or a PK library, not the user, changed the question.</summary>
+        public bool SystemModified { get; set; }
+
+        public void SetSystemModified(bool Modified)
+        {
+            SystemModified = Modified;
+        }
+
+        public void HideAllAnswers()
+        {
+            Answers.HideAllAnswers();
+        }
+
+        public void ShowAllAnswers()
+        {
+            Answers.ShowAllAnswers();
+        }
+
+        public int VisibleAnswerCount
+        {
+            get { return Answers.VisibleAnswerCount; }
+        }
+
+        /// <summary>Selects the answer of that backend name; false, and the answer unchanged, when there is none.</summary>
+        public bool SetCurrentAnswer(string BackendName)
+        {
+            Answer answer = Answers[BackendName];
+            if (answer == null)
+                return false;
+            CurrentAnswer = answer;
+            return true;
+        }
+
+        /// <summary>Selects the answer of that backend name and records who answered.</summary>
+        public bool SetCurrentAnswerByAnswerNameAndAnsweredBy(string BackendName, AnsweredBy answeredBy)
+        {
+            if (!SetCurrentAnswer(BackendName))
+                return false;
+            AnsweredBy = answeredBy;
+            return true;
+        }
+
+        /// <summary>Sets the value and records who answered.</summary>
+        public void SetCurrentFloatValueAndAnsweredBy(float Value, AnsweredBy answeredBy)
+        {
+            CurrentFloatValue = Value;
+            AnsweredBy = answeredBy;
+        }
+
+        /// <summary>Keeps the current answer when it is still visible; else selects the first visible answer, or none.</summary>
+        public void ValidateCurrentAnswer()
+        {
+            if (CurrentAnswer != null && CurrentAnswer.Visible && Answers.Contains(CurrentAnswer))
+                return;
+            List<Answer> visible = Answers.GetVisibleAnswers();
+            CurrentAnswer = visible.Count > 0 ? visible[0] : null;
+        }
     }
 }

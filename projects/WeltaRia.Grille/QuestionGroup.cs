@@ -35,5 +35,15 @@ namespace WeltaRia
         public string InfoLinkIconURL { get; set; }
 
         public string InfoLinkToolTipMessage { get; set; }
+
+        public void HideAllQuestions()
+        {
+            Questions.HideAllQuestions();
+        }
+
+        public bool HasVisibleQuestions
+        {
+            get { return Questions.Exists(q => q.Visible); }
+        }
     }
 }

@@ -48,5 +48,35 @@ namespace WeltaRia
         {
             get { return Find(q => q.QuestionID == id); }
         }
+
+        /// <summary>The visible questions, in order.</summary>
+        public QuestionList VisibleQuestions
+        {
+            get { return new QuestionList(FindAll(q => q.Visible)); }
+        }
+
+        public Question ItemByBackEndName(string BackendName)
+        {
+            return this[BackendName];
+        }
+
+        /// <summary>The question of that ID (as text) or, failing that, of that backend name.</summary>
+        public Question ItemByID(string ID)
+        {
+            Guid id;
+            if (Guid.TryParse(ID, out id))
+                return this[id];
+            return this[ID];
+        }
+
+        public bool IsDefined(string BackendName)
+        {
+            return this[BackendName] != null;
+        }
+
+        public void HideAllQuestions()
+        {
+            ForEach(q => q.Visible = false);
+        }
     }
 }

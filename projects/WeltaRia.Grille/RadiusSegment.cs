@@ -1,7 +1,9 @@
+using System;
+
 namespace WeltaRia
 {
     /// <summary>An arc about (CenterX, CenterY), from StartAngle through EndAngle more.</summary>
-    public class RadiusSegment
+    public class RadiusSegment : ISegment
     {
         public float Radius { get; set; }
         public float CenterX { get; set; }
@@ -16,6 +18,33 @@ namespace WeltaRia
             this.CenterY = CenterY;
             this.StartAngle = StartAngle;
             this.EndAngle = EndAngle;
+        }
+
+        // The arc runs from StartAngle to EndAngle, in degrees, around its center.
+        public SegmentTypes SegmentType
+        {
+            get { return SegmentTypes.Radius; }
+        }
+
+        public Point GetStartPoint()
+        {
+            return PointAt(StartAngle);
+        }
+
+        public Point GetEndPoint()
+        {
+            return PointAt(EndAngle);
+        }
+
+        private Point PointAt(float Degrees)
+        {
+            double radians = Degrees * Math.PI / 180;
+            return new Point((float)(CenterX + Radius * Math.Cos(radians)), (float)(CenterY + Radius * Math.Sin(radians)));
+        }
+
+        public float Length
+        {
+            get { return (float)(Radius * Math.Abs(EndAngle - StartAngle) * Math.PI / 180); }
         }
     }
 }

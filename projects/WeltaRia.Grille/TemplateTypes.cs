@@ -8,6 +8,15 @@ namespace WeltaRia
         ShapeIDs,
         ProductConfigurationIDs,
         BaseProductTypes,
-        SubUnitTypes
+        SubUnitTypes,
+        NotSpecified,
+        Series,
+        ProductType,
+        Shape,
+        ProductConfiguration,
+        BaseProductType,
+        SubUnitType,
+        SeriesFamily,
+        Product
     }
 }

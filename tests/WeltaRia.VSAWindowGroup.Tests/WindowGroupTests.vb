@@ -74,6 +74,35 @@ Public Class WindowGroupTests
             Return New ArrayList
         End Function
 
+        Public ReadOnly Property PKVersion As Integer Implements WeltaRia.Data.IDataAccess.PKVersion
+        Public ReadOnly Property PKPath As String = "" Implements WeltaRia.Data.IDataAccess.PKPath
+        Public ReadOnly Property ConfiguratorPath As String = "" Implements WeltaRia.Data.IDataAccess.ConfiguratorPath
+        Public ReadOnly Property DataAccessSQLConnectionType As WeltaRia.Data.SQLConnectionType Implements WeltaRia.Data.IDataAccess.DataAccessSQLConnectionType
+
+        Public Function LookupPricingAttr(ByVal PriceCode As String, ByVal PriceGroup As String, ByVal Attr1 As String, ByVal Attr2 As String) As Single Implements WeltaRia.Data.IDataAccess.LookupPricingAttr
+            Return 0
+        End Function
+
+        Public Function LookupPricingAttr(ByVal PriceCode As String, ByVal PriceGroup As String, ByVal Attr1 As String, ByVal Attr2 As String, ByVal priceBook As Integer) As Single Implements WeltaRia.Data.IDataAccess.LookupPricingAttr
+            Return 0
+        End Function
+
+        Public Function LookupPricingDim(ByVal PriceCode As String, ByVal PriceGroup As String, ByVal Width As Single, ByVal Height As Single, ByRef ReturnCode As WeltaRia.Data.PricingReturnCodes, ByVal priceBook As Integer) As Single Implements WeltaRia.Data.IDataAccess.LookupPricingDim
+            Return 0
+        End Function
+
+        Public Function LookupDimAttr(ByVal Code As String, ByVal Group As String, ByVal Width As Single, ByVal Height As Single, ByRef ReturnCode As WeltaRia.Data.PricingReturnCodes) As String Implements WeltaRia.Data.IDataAccess.LookupDimAttr
+            Return ""
+        End Function
+
+        Public Function LookupAttribute(ByVal Attr1 As String, ByVal Attr2 As String, ByVal Attr3 As String, ByVal Group As String) As String Implements WeltaRia.Data.IDataAccess.LookupAttribute
+            Return ""
+        End Function
+
+        Public Function GetLeadTimeCodeValue(ByVal LeadTimeCode As String) As Integer Implements WeltaRia.Data.IDataAccess.GetLeadTimeCodeValue
+            Return 0
+        End Function
+
         Public Function GetSGDimension(ByRef type As String) As Double Implements WeltaRia.Data.IDataAccess.GetSGDimension
             Return 0
         End Function

@@ -29,6 +29,16 @@ namespace WeltaRia.ZALRAZO.Tests
             public object GetGrillePatternClass(int GPI, string monikeranddll) { return null; }
             public object GetMullWindowGroupClass(int WrapID) { return null; }
             public ArrayList GetStainedGlassList() { return Glasses; }
+            public int PKVersion { get { return 0; } }
+            public string PKPath { get { return ""; } }
+            public string ConfiguratorPath { get { return ""; } }
+            public WeltaRia.Data.SQLConnectionType DataAccessSQLConnectionType { get { return WeltaRia.Data.SQLConnectionType.SQLite; } }
+            public float LookupPricingAttr(string PriceCode, string PriceGroup, string Attr1, string Attr2) { return 0f; }
+            public float LookupPricingAttr(string PriceCode, string PriceGroup, string Attr1, string Attr2, int priceBook) { return 0f; }
+            public float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode, int priceBook) { return 0f; }
+            public string LookupDimAttr(string Code, string Group, float Width, float Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode) { return ""; }
+            public string LookupAttribute(string Attr1, string Attr2, string Attr3, string Group) { return ""; }
+            public int GetLeadTimeCodeValue(string LeadTimeCode) { return 0; }
             public double GetSGDimension(ref string type)
             {
                 if (type != "TotalThickness")

@@ -13,13 +13,13 @@ Public MustInherit Class NonCS_Pricing
 
     ''' <summary>One price modifier of a unit, mull, window set or the order: its name, limits and amount.</summary>
     Public Class ScriptPriceMod
-        Public Sub New(ByVal Name As String, ByVal Hidden As Boolean, ByVal ID As Integer, ByVal MinValue As Single, ByVal MaxValue As Single, ByVal SortOrder As Integer, ByVal Description As String, ByVal Category As ScriptPriceModCategory, ByVal Note As String)
+        Public Sub New(ByVal Name As String, ByVal Hidden As Boolean, ByVal ID As Integer, ByVal MinValue As Single, ByVal MaxValue As Single, ByVal DefaultValue As Single, ByVal Description As String, ByVal Category As ScriptPriceModCategory, ByVal Note As String)
             Me.Name = Name
             Me.Hidden = Hidden
             Me.ID = ID
             Me.MinValue = MinValue
             Me.MaxValue = MaxValue
-            Me.SortOrder = SortOrder
+            Me.DefaultValue = DefaultValue
             Me.Description = Description
             Me.Category = Category
             Me.Note = Note
@@ -29,10 +29,14 @@ Public MustInherit Class NonCS_Pricing
         Public Property ID As Integer
         Public Property MinValue As Single
         Public Property MaxValue As Single
-        Public Property SortOrder As Integer
+        Public Property DefaultValue As Single
         Public Property Description As String
         Public Property Category As ScriptPriceModCategory
         Public Property Note As String
+
+        ''' <summary>The amount, kept within MinValue and MaxValue; IsSet once a rule set it.</summary>
+        Public Property Value As Single
+        Public Property IsSet As Boolean
     End Class
 
     ''' <summary>The price modifiers of one priced object.</summary>
@@ -43,14 +47,71 @@ Public MustInherit Class NonCS_Pricing
         Public Sub New(ByVal Capacity As Integer)
             MyBase.New(Capacity)
         End Sub
+
+        ''' <summary>The modifier of that name; Nothing when there is none.</summary>
+        Public Function FindByName(ByVal Name As String) As ScriptPriceMod
+            Return Find(Function(pm) pm.Name = Name)
+        End Function
     End Class
 
-    ''' <summary>A priced object (unit, mull, window set or the order) and its price modifiers.</summary>
+    ''' <summary>The price modifier containers of a unit's sub-units, by sub-unit kind (an empty list for a kind it has none of).</summary>
+    Public Class SubUnitPriceModContainers
+        Inherits Dictionary(Of SubUnitTypes, List(Of PriceModContainer))
+
+        Default Public Overloads ReadOnly Property Item(ByVal SubUnitType As SubUnitTypes) As List(Of PriceModContainer)
+            Get
+                If Not ContainsKey(SubUnitType) Then MyBase.Item(SubUnitType) = New List(Of PriceModContainer)
+                Return MyBase.Item(SubUnitType)
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>A priced object (unit, sub-unit, glass, mull, window set or the order) and its price modifiers.</summary>
     Public Class PriceModContainer
-        Public Property lPriceMods As ScriptPriceModList
+        Public Property ContainingUnit As AWindow
+        Public Property ContainingGlass As Glass
+        Public Property ContainingMull As Mull
+        Public Property ContainingWindowset As AWindowset
+        Public Property lPriceMods As New ScriptPriceModList
+        Public ReadOnly Property lSubUnits As New SubUnitPriceModContainers
+
+        ''' <summary>The text put before and after a modifier's name when it is reported.</summary>
+        Public Property ModNamePrefix As String = ""
+        Public Property ModNameSuffix As String = ""
+
+        ''' <summary>Sets the amount of the modifier of that name, kept within its limits; False when there is none.</summary>
+        Public Function SetPriceModValue(ByVal Name As String, ByVal Value As Single) As Boolean
+            Dim oMod As ScriptPriceMod = lPriceMods.FindByName(Name)
+            If oMod Is Nothing Then Return False
+            oMod.Value = Math.Min(Math.Max(Value, oMod.MinValue), oMod.MaxValue)
+            oMod.IsSet = True
+            Return True
+        End Function
+
+        ''' <summary>The amount of the modifier of that name; 0 when there is none.</summary>
+        Public Function GetPriceModValue(ByVal Name As String) As Single
+            Dim oMod As ScriptPriceMod = lPriceMods.FindByName(Name)
+            If oMod Is Nothing Then Return 0
+            Return oMod.Value
+        End Function
+
+        ''' <summary>
+        ''' Makes a container for each sub-unit of the unit whose kind is listed, under that kind in
+        ''' lSubUnits; each listed kind gets its list, empty when the unit has none of it.
+        ''' </summary>
+        Public Sub SetupSubunitHierarchy(ByVal SubUnitTypesToPrice As IEnumerable(Of SubUnitTypes))
+            lSubUnits.Clear()
+            For Each eType As SubUnitTypes In SubUnitTypesToPrice
+                Dim lContainers As List(Of PriceModContainer) = lSubUnits(eType)
+                If ContainingUnit Is Nothing Then Continue For
+                For Each oSubUnit As AWindow In ContainingUnit.SubUnits.GetByType(eType)
+                    lContainers.Add(New PriceModContainer With {.ContainingUnit = oSubUnit})
+                Next
+            Next
+        End Sub
     End Class
 
-    ''' <summary>The price modifiers a custom pricing condition is evaluated for, in a price book.</summary>
+    ''' <summary>The price modifiers a custom pricing condition is evaluated for, in a price book: the unit (or the sub-unit's unit), the sub-unit and the mull they are for.</summary>
     Public Class CustomPricingConditionParam
         Public Sub New(ByVal PriceMods As PriceModContainer, ByVal PriceBookID As Integer)
             Me.PriceMods = PriceMods
@@ -58,26 +119,54 @@ Public MustInherit Class NonCS_Pricing
         End Sub
         Public Property PriceMods As PriceModContainer
         Public Property PriceBookID As Integer
+
+        Public ReadOnly Property Window As AWindow
+            Get
+                If PriceMods Is Nothing OrElse PriceMods.ContainingUnit Is Nothing Then Return Nothing
+                If PriceMods.ContainingUnit.ParentWindow IsNot Nothing Then Return PriceMods.ContainingUnit.ParentWindow
+                Return PriceMods.ContainingUnit
+            End Get
+        End Property
+
+        Public ReadOnly Property SubUnit As AWindow
+            Get
+                If PriceMods Is Nothing OrElse PriceMods.ContainingUnit Is Nothing OrElse PriceMods.ContainingUnit.ParentWindow Is Nothing Then Return Nothing
+                Return PriceMods.ContainingUnit
+            End Get
+        End Property
+
+        Public ReadOnly Property Mull As Mull
+            Get
+                Return If(PriceMods Is Nothing, Nothing, PriceMods.ContainingMull)
+            End Get
+        End Property
     End Class
 
     ''' <summary>The price modifiers a custom pricing value is computed for, in a price book.</summary>
     Public Class CustomPricingValueParam
+        Inherits CustomPricingConditionParam
         Public Sub New(ByVal PriceMods As PriceModContainer, ByVal PriceBookID As Integer)
-            Me.PriceMods = PriceMods
-            Me.PriceBookID = PriceBookID
+            MyBase.New(PriceMods, PriceBookID)
         End Sub
-        Public Property PriceMods As PriceModContainer
-        Public Property PriceBookID As Integer
     End Class
 
     ''' <summary>What a custom pricing function is run for.</summary>
     Public Class CustomPricingFunctionParam
     End Class
 
-    ''' <summary>The dimension sets a price is looked up by.</summary>
-    Public Enum DimensionSets
-        None
-    End Enum
+    ''' <summary>One step of the pricing history: which modifier a rule set, on which unit, how and to what.</summary>
+    Public Class PricingHistoryEntry
+        Public Property ModName As String
+        Public Property Value As Single
+        Public Property WindowIndex As Integer
+        Public Property SubUnitIndex As Integer
+        Public Property SubUnitType As SubUnitTypes
+        Public Property MullIndex As Integer
+        Public Property Operation As String
+        Public Property RuleID As Integer
+        Public Property BaseValue As Single
+        Public Property IsCustom As Boolean
+    End Class
 
     Protected m_Common As AVSACommon
     Protected m_iPriceBookID As Integer
@@ -85,6 +174,34 @@ Public MustInherit Class NonCS_Pricing
     Protected m_lMullPriceMods As New List(Of PriceModContainer)
     Protected m_lWindowsetPriceMods As New List(Of PriceModContainer)
     Protected m_CommonPriceMods As New PriceModContainer
+
+    ''' <summary>What the rules set, in the order they ran.</summary>
+    Public ReadOnly Property PricingHistory As New List(Of PricingHistoryEntry)
+
+    ''' <summary>Records that a rule set a modifier (see PricingHistoryEntry).</summary>
+    Protected Sub AddPricingHistory(ByVal ModName As String, ByVal Value As Single, ByVal WindowIndex As Integer, ByVal SubUnitIndex As Integer, Optional ByVal SubUnitType As SubUnitTypes = SubUnitTypes.NotSpecified, Optional ByVal MullIndex As Integer = -1, Optional ByVal Operation As String = "=", Optional ByVal RuleID As Integer = 0, Optional ByVal BaseValue As Single = 0, Optional ByVal IsCustom As Boolean = False)
+        PricingHistory.Add(New PricingHistoryEntry With {.ModName = ModName, .Value = Value, .WindowIndex = WindowIndex, .SubUnitIndex = SubUnitIndex, .SubUnitType = SubUnitType, .MullIndex = MullIndex, .Operation = Operation, .RuleID = RuleID, .BaseValue = BaseValue, .IsCustom = IsCustom})
+    End Sub
+
+    ''' <summary>True when the question exists and is shown.</summary>
+    Protected Function IsVisible(ByVal SourceQuestion As Question) As Boolean
+        Return SourceQuestion IsNot Nothing AndAlso SourceQuestion.Visible
+    End Function
+
+    ''' <summary>
+    ''' The price of a dimension price table row for the glass's size, or the unit's when no glass
+    ''' is given, in the price book (the data access matches the row).
+    ''' </summary>
+    Protected Function DimensionalLookup(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, ByVal UseCallSize As Boolean, ByVal RoundFirstBy As RoundFirst, ByVal PriceTable As String, ByVal PriceBookID As Integer) As Single
+        Dim fWidth, fHeight As Single
+        If SourceGlass IsNot Nothing Then
+            fWidth = SourceGlass.Width : fHeight = SourceGlass.Height
+        ElseIf SourceUnit IsNot Nothing Then
+            fWidth = SourceUnit.Width : fHeight = SourceUnit.Height
+        End If
+        Dim eReturnCode As PricingReturnCodes
+        Return DataAccess.LookupPricingDim(PriceTable, "0", fWidth, fHeight, eReturnCode, PriceBookID)
+    End Function
 
     Protected Overridable Function CustomCondition(ByVal FunctionName As String, ByVal Params As CustomPricingConditionParam) As Boolean
         Return False

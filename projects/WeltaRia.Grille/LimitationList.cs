@@ -1,0 +1,9 @@
+using System.Collections.Generic;
+
+namespace WeltaRia
+{
+    /// <summary>The limitations of a unit, window set or group.</summary>
+    public class LimitationList : List<Limitations>
+    {
+    }
+}

@@ -1,0 +1,29 @@
+using System;
+using System.Collections.Generic;
+
+namespace WeltaRia
+{
+    /// <summary>Where a performance rating is shown.</summary>
+    [Flags]
+    public enum PerformanceRatingDefinitionVisibility
+    {
+        None = 0,
+        Glass = 1,
+        IntegratedPacketSubReport = 2,
+        LineItemBrochure = 4,
+        PartArray = 8
+    }
+
+    /// <summary>A performance rating a window group reports: its backend name, description and where it shows.</summary>
+    public class PerformanceRatingDefinition
+    {
+        public string BackendName { get; set; }
+        public string Description { get; set; }
+        public PerformanceRatingDefinitionVisibility Visibility { get; set; }
+    }
+
+    /// <summary>The performance ratings a window group reports.</summary>
+    public class PerformanceRatingDefinitionList : List<PerformanceRatingDefinition>
+    {
+    }
+}
