@@ -171,7 +171,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 
 #Region "Properties"
 
-    Public Overridable Property Height As Double
+    Public Overridable Property Height As Double Implements IAdvancedDrawingParametric.Height
         Get
             Return dHeight
         End Get
@@ -189,7 +189,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         End Set
     End Property
 
-    Public Overridable Property Width As Double
+    Public Overridable Property Width As Double Implements IAdvancedDrawingParametric.Width
         Get
             Return dWidth
         End Get
@@ -202,7 +202,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         End Set
     End Property
 
-    Public Overridable Property StartX As Double
+    Public Overridable Property StartX As Double Implements IAdvancedDrawingParametric.StartX
         Get
             Return dStartX
         End Get
@@ -215,7 +215,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         End Set
     End Property
 
-    Public Overridable Property StartY As Double
+    Public Overridable Property StartY As Double Implements IAdvancedDrawingParametric.StartY
         Get
             Return dStartY
         End Get
@@ -248,7 +248,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         End Get
     End Property
 
-    Public Overridable Property Radius As Double
+    Public Overridable Property Radius As Double Implements IAdvancedDrawingParametric.Radius
         Get
             Return dRadius
         End Get
@@ -365,7 +365,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         End Set
     End Property
 
-    Public Overridable Property Facing As FacingTypes
+    Public Overridable Property Facing As FacingTypes Implements IAdvancedDrawingParametric.Facing
         Get
             Return oFacing
         End Get
@@ -378,7 +378,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         End Set
     End Property
 
-    Public Overridable Property ShortSide As Double
+    Public Overridable Property ShortSide As Double Implements IAdvancedDrawingParametric.ShortSide
         Get
             Return dShortSide
         End Get
@@ -391,7 +391,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         End Set
     End Property
 
-    Public Overridable Property HeadLength As Double
+    Public Overridable Property HeadLength As Double Implements IAdvancedDrawingParametric.HeadLength
         Get
             Return dHeadLength
         End Get

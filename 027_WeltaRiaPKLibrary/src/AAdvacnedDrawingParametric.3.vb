@@ -141,7 +141,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         End Get
     End Property
 
-    Public Overridable Property Components As List(Of IComponent)
+    Public Overridable Property Components As List(Of IComponent) Implements IAdvancedDrawingParametric.Components
         Get
             Return oComponents
         End Get
@@ -151,7 +151,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         End Set
     End Property
 
-    Public Overridable Property Shape As ExtendedShapes
+    Public Overridable Property Shape As ExtendedShapes Implements IAdvancedDrawingParametric.Shape
         Get
             Return oShape
         End Get

@@ -45,7 +45,7 @@ Public MustInherit Class AMeasurementInfo
         End Set
     End Property
 
-    Public Shadows Function GetSerialization(ForStandard As Boolean, ForHashCode As Boolean) As String
+    Public Shadows Function GetSerialization(ForStandard As Boolean, ForHashCode As Boolean) As String Implements IMeasurementInfo.GetSerialization
         Dim sb As New System.Text.StringBuilder
         Dim thisSerWriter As System.Xml.XmlWriter
         thisSerWriter = System.Xml.XmlWriter.Create(sb, XmlSettingHelper.GetSettings)

@@ -124,7 +124,7 @@ Public Class CircleInsertConfigurationParametric
             ' between the lowest head vertex and the highest sill vertex.
             dVsbHeight = dHeadBottom - dSillTop
 
-            Dim oVisibleBrabeRen As New WeltaRia.PointD(dLeft + (dVsbWidth / 2), dSillTop + (dVsbHeight / 2))
+            Dim oVisibleBrabeRen As New PointD(dLeft + (dVsbWidth / 2), dSillTop + (dVsbHeight / 2))
 
             Dim dRadiusToUse As Double = 0
             If CirclePanelRadius > 0 Then

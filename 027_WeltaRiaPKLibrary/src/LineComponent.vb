@@ -662,12 +662,12 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
     ''' and KeepColorWhenSelected are not part of the XML. The location is stored as its integer
     ''' value, so renumbering ComponentLocations changes how saved data loads.
     ''' </summary>
-    Public Overrides Function GetSerialization(ByVal ForStandard As Boolean, ByVal ForHashCode As Boolean) As String
+    Public Overrides Function GetSerialization(ByVal ForStandard As Boolean, ByVal ForHashCode As Boolean) As String Implements IComponent.GetSerialization
         Dim XMLSerialization As New System.Text.StringBuilder
         Dim XMLWriter As XmlWriter = XmlWriter.Create(XMLSerialization, TormeVex.XmlSettingHelper.GetSettings())
         XMLWriter.WriteStartElement("LineComponent")
-        XMLWriter.WriteStartElement("StartPoint") : XMLWriter.WriteAttributeString("Value", ZALDETIA.SharedLibrary.DrawingHelpers.PointDToString(Me.oStartPoint, System.Globalization.CultureInfo.InvariantCulture)) : XMLWriter.WriteEndElement()
-        XMLWriter.WriteStartElement("EndPoint") : XMLWriter.WriteAttributeString("Value", ZALDETIA.SharedLibrary.DrawingHelpers.PointDToString(Me.oEndPoint, System.Globalization.CultureInfo.InvariantCulture)) : XMLWriter.WriteEndElement()
+        XMLWriter.WriteStartElement("StartPoint") : XMLWriter.WriteAttributeString("Value", SharedLibrary.DrawingHelpers.PointDToString(Me.oStartPoint, System.Globalization.CultureInfo.InvariantCulture)) : XMLWriter.WriteEndElement()
+        XMLWriter.WriteStartElement("EndPoint") : XMLWriter.WriteAttributeString("Value", SharedLibrary.DrawingHelpers.PointDToString(Me.oEndPoint, System.Globalization.CultureInfo.InvariantCulture)) : XMLWriter.WriteEndElement()
         XMLWriter.WriteStartElement("ComponentLocation") : XMLWriter.WriteAttributeString("Value", CInt(Me.oComponentLocation).ToString) : XMLWriter.WriteEndElement()
         XMLWriter.WriteStartElement("Color") : XMLWriter.WriteAttributeString("Value", Me.oColor.ToArgb().ToString) : XMLWriter.WriteEndElement()
         XMLWriter.WriteEndElement()
@@ -693,8 +693,8 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
             For Each MemberNode As XmlNode In ADPNode.ChildNodes
                 Dim MemberValue As String = "" : If IsNothing(MemberNode.Attributes("Value")) = False Then MemberValue = MemberNode.Attributes("Value").Value
                 Select Case MemberNode.Name
-                    Case "StartPoint" : Me.oStartPoint = ZALDETIA.SharedLibrary.DrawingHelpers.ParsePointD(MemberValue, System.Globalization.CultureInfo.InvariantCulture)
-                    Case "EndPoint" : Me.oEndPoint = ZALDETIA.SharedLibrary.DrawingHelpers.ParsePointD(MemberValue, System.Globalization.CultureInfo.InvariantCulture)
+                    Case "StartPoint" : Me.oStartPoint = SharedLibrary.DrawingHelpers.ParsePointD(MemberValue, System.Globalization.CultureInfo.InvariantCulture)
+                    Case "EndPoint" : Me.oEndPoint = SharedLibrary.DrawingHelpers.ParsePointD(MemberValue, System.Globalization.CultureInfo.InvariantCulture)
                     ' The text is the integer written by GetSerialization, converted back to
                     ' the enum.
                     Case "ComponentLocation" : Me.oComponentLocation = CType(MemberValue, ComponentLocations)

@@ -229,7 +229,7 @@ Public Class OffsetSettings
 #Region "ADP Serialization"
 
     Public Function GetSerialization(ForStandard As Boolean, ForHashCode As Boolean) As String
-        Dim ADPBuilder As New Text.StringBuilder
+        Dim ADPBuilder As New System.Text.StringBuilder
 
         Dim xmlWriter As System.Xml.XmlWriter = _
             System.Xml.XmlWriter.Create(ADPBuilder, TormeVex.XmlSettingHelper.GetSettings)

@@ -1720,9 +1720,9 @@ Public Class RadiusComponent
     ''' color is stored as an ARGB integer. ID, KeepColorWhenSelected and the default line width and
     ''' style are not written.
     ''' </summary>
-    Public Overrides Function GetSerialization(ByVal ForStandard As Boolean, ByVal ForHashCode As Boolean) As String
+    Public Overrides Function GetSerialization(ByVal ForStandard As Boolean, ByVal ForHashCode As Boolean) As String Implements IComponent.GetSerialization
         'Setup the xml document
-        Dim sb As New Text.StringBuilder
+        Dim sb As New System.Text.StringBuilder
         Dim InfoSerial As XmlWriter = XmlWriter.Create(sb, XmlSettingHelper.GetSettings)
         With InfoSerial
             .WriteStartElement("RadiusComponent")

@@ -326,7 +326,7 @@ Public Class RegionComponent
     ''' Serializing a component.
     ''' </summary>
     ''' <returns>Components serialization string.</returns>
-    Overrides Function GetSerialization(ForStandard As Boolean, ForHashCode As Boolean) As String
+    Overrides Function GetSerialization(ForStandard As Boolean, ForHashCode As Boolean) As String Implements IComponent.GetSerialization
         Dim builder As New StringBuilder
         Dim xmlW As XmlWriter = XmlWriter.Create(builder, XmlSettingHelper.GetSettings)
 

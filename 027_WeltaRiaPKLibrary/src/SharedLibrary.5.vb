@@ -547,9 +547,9 @@ Partial Public Class SharedLibrary
         Public Shared Function GetHalfPlanIntersectionComponents(ByVal TestComponents() As IComponent) As IComponent()
             Dim oResultComponentList As New List(Of IComponent)
             Dim oLines As New List(Of IComponent)
-            Dim oIntersectionPoints As New List(Of ZALDETIA.DataModel.PointD)
-            Dim oPointCompParing As New List(Of ZALDETIA.ComponentServices.PointComponentsParing)
-            Dim oTestLinesDict As New Dictionary(Of IComponent, ZALDETIA.DataModel.PointD())
+            Dim oIntersectionPoints As New List(Of PointD)
+            Dim oPointCompParing As New List(Of PointComponentsParing)
+            Dim oTestLinesDict As New Dictionary(Of IComponent, PointD())
 
             Dim PointCount As Integer
 
@@ -691,7 +691,7 @@ Partial Public Class SharedLibrary
                             End If
                         End If
                     Next
-                    oPointCompParing.Add(New ZALDETIA.ComponentServices.PointComponentsParing(aOverlapPoint.Key, oNewCompList))
+                    oPointCompParing.Add(New PointComponentsParing(aOverlapPoint.Key, oNewCompList))
                 End If
             Next
 

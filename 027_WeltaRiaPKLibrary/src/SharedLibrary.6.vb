@@ -54,18 +54,18 @@ Partial Public Class SharedLibrary
                     ' (0.015625). Sloped lines fall through and get Right.
                     If Math.Abs(oPrimeLine.X1 - oPrimeLine.X2) <= (1 / 64) Then
                         If oPrimeLine.Y1 < oPrimeLine.Y2 Then
-                            oSegs(i).Orientation = WeltaRia.Orientation.Up
+                            oSegs(i).Orientation = Orientation.Up
                         Else
-                            oSegs(i).Orientation = WeltaRia.Orientation.Down
+                            oSegs(i).Orientation = Orientation.Down
                         End If
                     ElseIf Math.Abs(oPrimeLine.Y1 - oPrimeLine.Y2) <= (1 / 64) Then
                         If oPrimeLine.X1 < oPrimeLine.X2 Then
-                            oSegs(i).Orientation = WeltaRia.Orientation.Right
+                            oSegs(i).Orientation = Orientation.Right
                         Else
-                            oSegs(i).Orientation = WeltaRia.Orientation.Left
+                            oSegs(i).Orientation = Orientation.Left
                         End If
                     Else
-                        oSegs(i).Orientation = WeltaRia.Orientation.Right
+                        oSegs(i).Orientation = Orientation.Right
                     End If
                 Catch
                     Try
@@ -106,7 +106,7 @@ Partial Public Class SharedLibrary
                             End Try
                         End Try
                         oSegs(i).Seg = oSeg
-                        oSegs(i).Orientation = WeltaRia.Orientation.Right
+                        oSegs(i).Orientation = Orientation.Right
                     Catch
                         ReDim Preserve oSegs(i - 1)
                     End Try

@@ -354,7 +354,7 @@ Public Class TextComponent
 	''' component keeps its constructor defaults for them. ForStandard and ForHashCode are not
 	''' read.
 	''' </summary>
-	Public Overrides Function GetSerialization(ByVal ForStandard As Boolean, ByVal ForHashCode As Boolean) As String
+	Public Overrides Function GetSerialization(ByVal ForStandard As Boolean, ByVal ForHashCode As Boolean) As String Implements IComponent.GetSerialization
 		Dim sbXML As New StringBuilder()
 		Dim writer As XmlWriter = XmlWriter.Create(sbXML, TormeVex.XmlSettingHelper.GetSettings())
 		writer.WriteStartElement("TextComponent")

@@ -187,7 +187,7 @@ Public Class ThreeBottomTwoTopConfigurationParametric
 
             Dim oInsideGothicRailComponents As New List(Of IComponent)
             Dim oBottomCenterRailComponents As New List(Of IComponent)
-            Dim oInsidePointList As New List(Of WeltaRia.PointD)
+            Dim oInsidePointList As New List(Of PointD)
             Dim oInsidePointDictionary As New Dictionary(Of PointD, String)
 
             'Lets set the properties of the gothic design

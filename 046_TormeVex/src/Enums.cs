@@ -258,7 +258,9 @@ namespace TormeVex
         Sidelite2 = 47,
         Sidelite3 = 48,
         Sidelite4 = 49,
-        PurchasedParts = 50
+        PurchasedParts = 50,
+        Cutstock,
+        ManufacturingBill
     }
     
     public enum CLSNameValueSQLToAccessTables

@@ -28,9 +28,9 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
         Dim SubUnitType As String
         Dim BoreWhichPanelVisibility As String
 
-        LockType = GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Boring")
-        UnitType = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
-        SubUnitType = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sub Unit Type")
+        LockType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Boring")
+        UnitType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
+        SubUnitType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sub Unit Type")
         IsInteriorSwingingDoor = CC_IsInteriorSwingingDoor(SourceWindow)
         IsTwoWide = CC_IsTwoWide(SourceWindow)
         BoreWhichPanelVisibility = "No"
@@ -89,14 +89,14 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
         Dim WidthValue As String
         Dim HeightValue As String
 
-        LockType = GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Door Hardware")
-        Dim Boring As String = GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Boring")
-        Hinging = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging")
-        UnitType = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
-        SashMaterial = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material")
-        ModelName = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model")
-        NominalSize = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Nominal Size", False)
-        GlassSize = GetQuestionCurrentBackEndValue(SourceWindow, "Glass", "Glass Size")
+        LockType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Door Hardware")
+        Dim Boring As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Boring")
+        Hinging = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging")
+        UnitType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
+        SashMaterial = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material")
+        ModelName = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model")
+        NominalSize = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Nominal Size", False)
+        GlassSize = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Glass", "Glass Size")
 
         IsNewKDoorPanels = CC_IsNewKDoorPanels(SourceWindow)
 
@@ -224,9 +224,9 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
         Dim SashMaterial As String
         Dim LockType As String
 
-        LockType = GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Door Hardware")
-        UnitType = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
-        SashMaterial = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material")
+        LockType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Door Hardware")
+        UnitType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
+        SashMaterial = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material")
         IsAllStat = CC_IsAllStat(SourceWindow)
         IsStatSash = CC_IsStatSash(SourceWindow)
 
@@ -264,10 +264,10 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
         Dim UnitType As String
         Dim SashMaterial As String
 
-        LockType = GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Door Hardware")
-        EdgeBore = GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Edge Bore")
-        UnitType = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
-        SashMaterial = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material")
+        LockType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Door Hardware")
+        EdgeBore = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Edge Bore")
+        UnitType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
+        SashMaterial = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material")
         IsAllStat = CC_IsAllStat(SourceWindow)
         IsStatSash = CC_IsStatSash(SourceWindow)
 
@@ -306,19 +306,19 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
         Dim StratType As String
         Dim SubUnitType As String
 
-        LockType = GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Door Hardware")
-        Boring = GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Boring")
-        UnitType = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
-        SashMaterial = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material")
-        Hinging = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging")
-        Operation = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Operation")
-        SubUnitType = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sub Unit Type")
+        LockType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Door Hardware")
+        Boring = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Boring")
+        UnitType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
+        SashMaterial = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material")
+        Hinging = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging")
+        Operation = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Operation")
+        SubUnitType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sub Unit Type")
         IsInteriorDoor = CC_IsInteriorDoor(SourceWindow)
         IsInteriorSwingingDoor = CC_IsInteriorSwingingDoor(SourceWindow)
         AllStat = CC_IsAllStat(SourceWindow)
         ' Lookup type from hinging, sub unit type and operation. It is compared only against
         ' "Inactive" below.
-        StratType = PK_LookupAttribute(SourceWindow, "287", Hinging, SubUnitType, Operation)
+        StratType = CommonConstants.PK_LookupAttribute(SourceWindow, "287", Hinging, SubUnitType, Operation)
 
 
         'Set visibility rules and Turnstyle 6/9/14
@@ -378,21 +378,21 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
         Dim StratType As String
         Dim StrikePrepVisibility As String
 
-        LockType = GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Door Hardware")
-        Boring = GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Boring")
-        Deadlock = GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Dead Lock Bore")
-        UnitType = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
-        SubUnitType = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sub Unit Type")
-        Hinging = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging")
-        Operation = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Operation")
-        SashMaterial = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material")
+        LockType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Door Hardware")
+        Boring = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Boring")
+        Deadlock = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Dead Lock Bore")
+        UnitType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type")
+        SubUnitType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sub Unit Type")
+        Hinging = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging")
+        Operation = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Operation")
+        SashMaterial = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material")
         IsInteriorSwingingDoor = CC_IsInteriorSwingingDoor(SourceWindow)
         IsInteriorPocketDoor = CC_IsInteriorPocketDoor(SourceWindow)
         AllStat = CC_IsAllStat(SourceWindow)
         IsOneWide = CC_IsOneWide(SourceWindow)
         IsFrenchHinged = CC_IsFrenchHinged(SourceWindow)
         IsUserOnDevServer = CC_IsUserOnDevServer(SourceWindow)
-        StratType = PK_LookupAttribute(SourceWindow, "287", Hinging, SubUnitType, Operation)
+        StratType = CommonConstants.PK_LookupAttribute(SourceWindow, "287", Hinging, SubUnitType, Operation)
         StrikePrepVisibility = "No"
 
         'Set visibility rules

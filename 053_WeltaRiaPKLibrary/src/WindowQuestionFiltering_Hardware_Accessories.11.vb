@@ -2,8 +2,8 @@ Imports WeltaRia.Interface
 Imports WeltaRia.Unmanaged
 Imports System.Math
 Imports WeltaRia
-Imports CPL = CommonConstants
-Imports CSF = CSSharedFunctions
+Imports CPL = WeltaRia.PKLibrary.CommonConstants
+Imports CSF = WeltaRia.PKLibrary.CSSharedFunctions
 Partial Public Class WindowQuestionFiltering_Hardware_Accessories
     Inherits VSAPKLibrary
 

@@ -555,7 +555,7 @@ Partial Public Class WindowQuestionFiltering_Hardware_Accessories
             ' Brushed Chrome - PVD, so CGI units always end on Brushed Chrome.
             If CC_IsCGImyQ(SourceWindow) Then
                 HingeColor.SetCurrentAnswer("Brushed Chrome")
-                HingeColor.AnsweredBy = ParadigmPlus.AnsweredBy.Rules_Engine
+                HingeColor.AnsweredBy = AnsweredBy.Rules_Engine
             End If
         End If
         ValidateInternalAnswers(SourceWindow, HingeColor, ColorsAllowed)

@@ -53,9 +53,9 @@ Partial Public Class BillOfMaterials_Screens
         Dim sScreenPlungerPinRightBottomInstructionValue As String
         Dim sSeries As String
         Dim sComponentProduct As String
-        Dim sUnitSize As String = GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Screen(s) Applied", True)
-        Dim sUnitType As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Unit Type", True)
-        Dim sUnitReverseOperation As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Reverse Operation", True)
+        Dim sUnitSize As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Screen(s) Applied", True)
+        Dim sUnitType As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Unit Type", True)
+        Dim sUnitReverseOperation As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Reverse Operation", True)
         Dim bIsFlippedVinylScreen As Boolean = False
 
         bIsVinylProduct = CC_IsVinyl(oWindow)
@@ -92,16 +92,16 @@ Partial Public Class BillOfMaterials_Screens
         ' operation from the Component Parts group. The flags below are only ever set to True here
         ' and never cleared.
         If bIsComponentPartsScreen = True Then
-            sComponentProduct = GetQuestionCurrentBackEndValue(oWindow, "Component Parts", "Component Product", True)
-            sSeries = GetQuestionCurrentBackEndValue(oWindow, "Component Parts", "Component Series", True)
-            sUnitType = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Unit Type", True)
-            sUnitReverseOperation = GetQuestionCurrentBackEndValue(oWindow, "Component Parts", "Reverse Operation", True)
+            sComponentProduct = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Component Parts", "Component Product", True)
+            sSeries = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Component Parts", "Component Series", True)
+            sUnitType = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Unit Type", True)
+            sUnitReverseOperation = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Component Parts", "Reverse Operation", True)
             If sSeries = "Latitude Series" Then bIsLatitudeProduct = True
             ' For component-parts screens, these four series count as vinyl.
             If sSeries = "Latitude Series" Or sSeries = "Windquest Series" Or sSeries = "Teutonic Series" Or sSeries = "Forgent Series" Then bIsVinylProduct = True
             If sComponentProduct.Contains("Single Slider") Then bIsSingleSlider = True
-            Dim sHandleType As String = GetQuestionCurrentBackEndValue(oWindow, "Component Parts", "Plunger/Pin Location", True)
-            Dim sHandleLocation As String = GetQuestionCurrentBackEndValue(oWindow, "Component Parts", "Handle Location", True)
+            Dim sHandleType As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Component Parts", "Plunger/Pin Location", True)
+            Dim sHandleLocation As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Component Parts", "Handle Location", True)
             Dim CrossbarLocationInstructionValue As String = ""
             Dim sScreenPlungerPinLeftOSVTopLocation_CPScreen As String = ""
             Dim sScreenPlungerPinLeftOSVBottomLocation_CPScreen As String = ""
@@ -203,7 +203,7 @@ Partial Public Class BillOfMaterials_Screens
             ' A "Flanged 3 Sides" unit drops "Pocket " (with its trailing space) from the product
             ' type. Because of the ElseIf, the Double Hung Bay rename here applies only when that
             ' removal did not happen.
-            Dim bIsDoorLeftStile As Boolean = (GetQuestionCurrentBackEndValue(oWindow, "Unit", "Vintage", True) = "Flanged 3 Sides")
+            Dim bIsDoorLeftStile As Boolean = (CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Vintage", True) = "Flanged 3 Sides")
             If bIsDoorLeftStile And oScreenPart.Instructions("Product Type").Value.Contains("Pocket ") = True Then
                 oScreenPart.Instructions("Product Type").Value = Replace(oScreenPart.Instructions("Product Type").Value, "Pocket ", "")
             ElseIf oScreenPart.Instructions("Product Type").Value.Contains("Double Hung Bay") Then
@@ -229,11 +229,11 @@ Partial Public Class BillOfMaterials_Screens
                 ' If TeutonicTiltTurn is selected as product type then Record hinging is lookedup and product type is re-assigned
                 Select Case oScreenPart.Instructions("Product Type").Value
                     Case "Teutonic Series-Tilt-Turn"
-                        Dim bRecordHinging As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Hinging", True)
+                        Dim bRecordHinging As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Hinging", True)
                         ' Component-parts screens take the hinging from the screen operation
                         ' answer. Other screens use the unit's hinging code.
                         If bIsComponentPartsScreen = True Then
-                            bRecordHinging = GetQuestionCurrentBackEndValue(oWindow, "Component Parts", "Screen Operation/Hinging", True)
+                            bRecordHinging = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Component Parts", "Screen Operation/Hinging", True)
                             Select Case bRecordHinging
                                 Case "Turn / Tilt"
                                     oScreenPart.Instructions("Product Type").Value = "Teutonic Series-TiltTurn"
@@ -410,10 +410,10 @@ Partial Public Class BillOfMaterials_Screens
 
             Dim sSpeciesFinish As String = GetSpeciesFinishColorDescription(oWindow, "Screen", "", True).Color
             Dim sDWSpeciesFinish As String = GetSpeciesFinishColorDescription(oWindow, "Screen", "", True).DW_Finish
-            Dim sBackEndValue As String = GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Screen", True)
+            Dim sBackEndValue As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Screen", True)
 
             If bIsComponentPartsScreen = True Then
-                sBackEndValue = GetQuestionCurrentBackEndValue(oWindow, "Component Parts", "Component Product", True)
+                sBackEndValue = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Component Parts", "Component Product", True)
             End If
 
             ' A wrap screen with no finish color uses the product answer in its place for the
@@ -434,11 +434,11 @@ Partial Public Class BillOfMaterials_Screens
             ' it, the second table is tried.
             Dim sScreenColorCode As String = "CF"
             If sScreenColorAvailability = "Stock Color" Then
-                sScreenColorCode = PK_LookupAttribute(oWindow, "231", "Screen Color", sSpeciesFinish, "-")
+                sScreenColorCode = CommonConstants.PK_LookupAttribute(oWindow, "231", "Screen Color", sSpeciesFinish, "-")
             End If
 
             If sScreenColorCode = "CF" Then
-                sScreenColorCode = PK_LookupAttribute(oWindow, "276", "Color Code", sSpeciesFinish, "-")
+                sScreenColorCode = CommonConstants.PK_LookupAttribute(oWindow, "276", "Color Code", sSpeciesFinish, "-")
             End If
 
             ' Any color code containing "Custom" adds the finish's DW color as the custom color.
@@ -689,7 +689,7 @@ Partial Public Class BillOfMaterials_Screens
         If Not (oScreenPart.Instructions("Mesh Type") Is Nothing) Then
             ' "No Mesh" is replaced by the hardware Mesh Type answer.
             If oScreenPart.Instructions("Mesh Type").Value = "No Mesh" Then
-                Dim MeshTypeValue As String = GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Mesh Type", True)
+                Dim MeshTypeValue As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Mesh Type", True)
                 oScreenPart.Instructions("Mesh Type").Value = MeshTypeValue
             End If
         End If

@@ -926,11 +926,11 @@ Partial Public Class WindowDimensionFiltering_LiftAndSlide
 
         'Updating function to implement PropertyBag
         Dim bRetrieveFromDB As Boolean = True
-        Dim DRComps As Data.DataSet = Nothing
+        Dim DRComps As System.Data.DataSet = Nothing
         Dim connection As String = ""
         Dim seriesValue As String = ""
 
-        DRComps = New Data.DataSet()
+        DRComps = New System.Data.DataSet()
 
         bRetrieveFromDB = True
         Dim strPropertyKey As String = "Series-" & windowset.SeriesID.ToString()

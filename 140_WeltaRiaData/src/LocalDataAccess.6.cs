@@ -875,7 +875,7 @@ namespace WeltaRia.Data
         public string LookupDimAttr(string Code, string Group, string Width, string Height, ref PricingReturnCodes ReturnCode)
         {
             // Defaults to width-first rounding and an empty business segment.
-            return LookupDimAttr(Code, Group, Width, Height, ref ReturnCode, RoundFirst.WIDTH);
+            return LookupDimAttr(Code, Group, Width, Height, ref ReturnCode, RoundFirst.Width);
         }
 
         public string LookupDimAttr(string Code, string Group, float Width, float Height, ref PricingReturnCodes ReturnCode, RoundFirst roundFirst, string bizSegment)
@@ -901,7 +901,7 @@ namespace WeltaRia.Data
 
         public string LookupDimAttr(string Code, string Group, float Width, float Height, ref PricingReturnCodes ReturnCode)
         {
-            return LookupDimAttr(Code, Group, Width, Height, ref ReturnCode, RoundFirst.WIDTH);
+            return LookupDimAttr(Code, Group, Width, Height, ref ReturnCode, RoundFirst.Width);
         }
 
 
@@ -1041,12 +1041,12 @@ namespace WeltaRia.Data
 
         public float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, ref PricingReturnCodes ReturnCode, int priceBook, string bizSegment)
         {
-            return LookupPricingDim(PriceCode, PriceGroup, Width, Height, ref ReturnCode, RoundFirst.WIDTH, priceBook, bizSegment);
+            return LookupPricingDim(PriceCode, PriceGroup, Width, Height, ref ReturnCode, RoundFirst.Width, priceBook, bizSegment);
         }
 
         public float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, ref PricingReturnCodes ReturnCode, int priceBook)
         {
-            return LookupPricingDim(PriceCode, PriceGroup, Width, Height, ref ReturnCode, RoundFirst.WIDTH, priceBook);
+            return LookupPricingDim(PriceCode, PriceGroup, Width, Height, ref ReturnCode, RoundFirst.Width, priceBook);
         }
 
         /// <summary>
@@ -1059,7 +1059,7 @@ namespace WeltaRia.Data
         /// <returns>The pricing result.</returns>
         public float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, ref PricingReturnCodes ReturnCode)
         {
-            return LookupPricingDim(PriceCode, PriceGroup, Width, Height, ref ReturnCode, RoundFirst.WIDTH, 0);
+            return LookupPricingDim(PriceCode, PriceGroup, Width, Height, ref ReturnCode, RoundFirst.Width, 0);
         }
 
 

@@ -4,4 +4,6 @@
 Public Enum DuplicateRemovalMethod
     Remove_All_Duplicates
     Remove_Duplicate_Groups
+    Adjecant_Only
+    Both
 End Enum

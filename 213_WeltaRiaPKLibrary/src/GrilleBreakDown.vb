@@ -22,4 +22,6 @@ End Structure
 Public Enum Desc_Sort
     PerUnit
     PerGlass
+    Glass
+    Unit
 End Enum

@@ -10,4 +10,15 @@ Public Enum Location
     Right_Center
     Top
     Bottom
+    AnsweredBy
+    Answers
+    CurrentAnswer
+    CurrentAnswerBackendName
+    HideAllAnswers
+    LeftCenter
+    Length
+    Middle
+    MiddleX
+    MiddleX_Right
+    Visible
 End Enum

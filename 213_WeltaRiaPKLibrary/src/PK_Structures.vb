@@ -58,6 +58,10 @@ Public Enum StandardBayProperties
     CenterUnitOpeningHeight = 12
     CenterUnitFrameWidth = 13
     CenterUnitFrameHeight = 14
+    FlankerUnitsFrameHeight
+    FlankerUnitsFrameWidth
+    FlankerUnitsOpeningWidth
+    None
 End Enum
 
 ''' <summary>
@@ -95,6 +99,13 @@ Public Enum StandardGardenWindowProperties
     TransomCenterUnitFrameHeight = 9
     TransomCenterUnitFrameWidth = 10
     GardenWindowSlope = 11
+    CenterUnitHeight
+    CenterUnitsShortSideHeight
+    CenterUnitWidth
+    FlankerHeight
+    FlankerWidth
+    SideExtrusionsHeight
+    TransomWidth
 End Enum
 
 Public Structure Struct_Description_Settings

@@ -3,7 +3,7 @@ Imports WeltaRia.VSAPKLibrary
 Imports ZALDETIA.WindowClassLibrary
 Imports TormeVex.RoutedDataObject
 Imports SharedFunctions = WeltaRia.VSAPKLibrary.CSSharedFunctions
-Imports CSSD = CSSharedFunctions.ComponentSwitches
+Imports CSSD = WeltaRia.PKLibrary.CSSharedFunctions.ComponentSwitches
 Imports CC = WeltaRia.VSAPKLibrary.CommonConstants
 Imports TormeVex
 

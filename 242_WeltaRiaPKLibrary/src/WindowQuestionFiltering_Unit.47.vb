@@ -54,11 +54,11 @@ Inherits VSAPKLibrary
         IsQuadSliding = CC_IsQuadSliding(SourceWindow)
         IsPivotDoor = CC_IsPivotDoor(SourceWindow)
 
-        UnitType = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type", True)
-        FrameType = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Frame Type", True)
-        Vintage = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Vintage", True)
-        Operation = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Operation", True)
-        SidelightOperation = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sidelite Operation", True)
+        UnitType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type", True)
+        FrameType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Frame Type", True)
+        Vintage = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Vintage", True)
+        Operation = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Operation", True)
+        SidelightOperation = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sidelite Operation", True)
         IsComplementary = CC_IsComplementaryProducts(SourceWindow)
         IsNonComplementaryUsingComplementarySizing = CC_IsNonComplementaryUsingComplementarySizing(SourceWindow)
 
@@ -113,7 +113,7 @@ Inherits VSAPKLibrary
 
             For Each A As Answer In FrameStyle.Answers
 
-                If PK_LookupAttribute(SourceWindow, "322", FrameStyleType, A.BackendName, "-") = "True" Then
+                If CommonConstants.PK_LookupAttribute(SourceWindow, "322", FrameStyleType, A.BackendName, "-") = "True" Then
                     A.Visible = True
                 End If
 
@@ -347,7 +347,7 @@ Inherits VSAPKLibrary
             If WinGrp IsNot Nothing Then
                 For Each ws As Windowset In SourceWindow.ParentWindowset.ParentWindowGroup.WindowSets
                     For Each win As Window In ws.Windows
-                        Dim FrameStyleValue As String = GetQuestionCurrentBackEndValue(win, "Unit", "Frame Style", True)
+                        Dim FrameStyleValue As String = CommonConstants.GetQuestionCurrentBackEndValue(win, "Unit", "Frame Style", True)
                         Dim SetValue As String = ""
 
                         ' The first window in the group, in WindowSets order, with a non-blank

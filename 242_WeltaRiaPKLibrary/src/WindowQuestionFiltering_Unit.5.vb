@@ -43,18 +43,18 @@ Partial Public Class WindowQuestionFiltering_Unit
         If bIsSlidingDoor Or bIsLiftSlide Or bIsMultiSlide Or bIsIBD Or bIsFoldingDoor Or bIsFoldingWindow Or bIsTiltSlideDoor Or bIs4500 And bIsExteriorDoor Then
             ' Reached when any of the door flags is set. In VB And binds tighter than Or, so
             ' bIs4500 counts here only together with bIsExteriorDoor.
-            Dim strUnitType As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type", True, "")
-            Dim strComponentPart As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Component Part", True, "")
-            Dim strPanelThickness As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Thickness", True, "")
+            Dim strUnitType As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type", True, "")
+            Dim strComponentPart As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Component Part", True, "")
+            Dim strPanelThickness As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Thickness", True, "")
             Dim bIsFieldService As Boolean = CC_IsFieldService(SourceWindow)
 
             If strUnitType = "Complete Unit" Or strUnitType = "Mull Kit" Or strUnitType = "Frame Only" Or strUnitType = "Parts Only" Or strComponentPart.Contains("Accessory Screw Package") Then
                 Dim strFrameKnockedDown As String = ""
                 Dim bBulkAndTransomsMulled As Boolean = False
-                Dim strHingeing As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging", True, "")
-                Dim strStationary As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Stationary Panels", True, "")
-                Dim strFloatingPanels As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Floating Panels", True, "")
-                Dim strPocket As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Pocket", True, "")
+                Dim strHingeing As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging", True, "")
+                Dim strStationary As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Stationary Panels", True, "")
+                Dim strFloatingPanels As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Floating Panels", True, "")
+                Dim strPocket As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Pocket", True, "")
                 Dim bIsInternal As Boolean = CC_IsInternal(SourceWindow)
                 Dim bIsVinyl As Boolean = CC_IsVinyl(SourceWindow)
                 bIsLatitude = CC_IsLatitude(SourceWindow)
@@ -218,7 +218,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                         ' Table 184 is keyed by the knock-down code and the answer backend name,
                         ' with "-" as the fallback. Answers are all hidden first, so only those
                         ' whose entry is exactly "True" end up shown.
-                        Dim strVisible As String = PK_LookupAttribute(SourceWindow, "184", strFrameKnockedDown, objAnswer.BackendName, "-")
+                        Dim strVisible As String = CommonConstants.PK_LookupAttribute(SourceWindow, "184", strFrameKnockedDown, objAnswer.BackendName, "-")
                         If strVisible = "True" Then
                             objAnswer.Visible = True
                         End If
@@ -293,8 +293,8 @@ Partial Public Class WindowQuestionFiltering_Unit
         If WhichTransom Is Nothing Then Exit Sub
 
         If CC_IsSwingingDoorTransom(SourceWindow) Then
-            Dim strOperation As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Operation", True, "")
-            Dim strWhichTransom As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Transom for Which Door", True, "")
+            Dim strOperation As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Operation", True, "")
+            Dim strWhichTransom As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Transom for Which Door", True, "")
             Dim strPanelHingeing As String
             'Issue 1216
             Dim bIsComplementaryProducts As Boolean = CC_IsComplementaryProducts(SourceWindow)
@@ -308,7 +308,7 @@ Partial Public Class WindowQuestionFiltering_Unit
 
             If SourceWindow.GetWindowsMulledToBottom.Count > 0 AndAlso CC_IsExteriorDoor(SourceWindow.GetWindowsMulledToBottom.Item(0)) Then
                 ' Only the first window mulled to the bottom is read.
-                strPanelHingeing = GetQuestionCurrentBackEndValue(SourceWindow.GetWindowsMulledToBottom.Item(0), "Unit", "Hinging", True, "")
+                strPanelHingeing = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow.GetWindowsMulledToBottom.Item(0), "Unit", "Hinging", True, "")
 
                 ' L or R hinging means a 1 wide active door. S or SDLT means a 1 wide stationary
                 ' one. Anything else, including an empty value, falls to "For Non-1 Wide".
@@ -343,8 +343,8 @@ Partial Public Class WindowQuestionFiltering_Unit
             Dim bIsHeritage As Boolean = SourceWindow.SeriesName = "Heritage Series"
             Dim bIsUltra As Boolean = SourceWindow.SeriesName = "Ultra Series"
             Dim bIsClassic As Boolean = SourceWindow.SeriesName = "Classic Series"
-            Dim strOperation As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Operation", True, "")
-            Dim strProductConfiguration As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model", True, "")
+            Dim strOperation As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Operation", True, "")
+            Dim strProductConfiguration As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model", True, "")
 
             If (bIsHeritage Or bIsUltra Or bIsClassic) And (strOperation = "Inswing" Or strOperation = "Outswing") Then
                 WhichTransomOverDoor.Visible = True
@@ -358,7 +358,7 @@ Partial Public Class WindowQuestionFiltering_Unit
             End If
 
             If SourceWindow.GetWindowsMulledToBottom.Count > 0 AndAlso CC_IsExteriorDoor(SourceWindow.GetWindowsMulledToBottom.Item(0)) Then
-                Dim strExteriorSash As String = GetQuestionCurrentBackEndValue(SourceWindow.GetWindowsMulledToBottom.Item(0), "Unit", "Sash Material", True, "")
+                Dim strExteriorSash As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow.GetWindowsMulledToBottom.Item(0), "Unit", "Sash Material", True, "")
                 ' Any sash material other than "Fiberglass", including empty, gives the
                 ' non-fiberglass answer.
                 If strExteriorSash = "Fiberglass" Then
@@ -387,8 +387,8 @@ Partial Public Class WindowQuestionFiltering_Unit
         If CC_IsExteriorDoor(SourceWindow) Then
             Dim bIsHeritage As Boolean = SourceWindow.SeriesName = "Heritage Series"
             Dim bIsUltra As Boolean = SourceWindow.SeriesName = "Ultra Series"
-            Dim strSidelite As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sidelite Operation", True, "")
-            Dim strHinge As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging", True, "")
+            Dim strSidelite As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sidelite Operation", True, "")
+            Dim strHinge As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging", True, "")
 
             If (bIsHeritage Or bIsUltra) And strHinge = "SDLT" And strSidelite = "Fixed - Direct Set" Then
                 WhichSideliteNextToDoor.Visible = True
@@ -397,7 +397,7 @@ Partial Public Class WindowQuestionFiltering_Unit
             'Make sure that we set a value for Non Fiberglass sidelites
             Dim bSetValue As Boolean = False
             If SourceWindow.GetWindowsMulledToLeft.Count > 0 AndAlso CC_IsExteriorDoor(SourceWindow.GetWindowsMulledToLeft.Item(0)) Then
-                Dim strSash As String = GetQuestionCurrentBackEndValue(SourceWindow.GetWindowsMulledToLeft.Item(0), "Unit", "Sash Material", True, "")
+                Dim strSash As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow.GetWindowsMulledToLeft.Item(0), "Unit", "Sash Material", True, "")
                 If strSash = "Fiberglass" Then
                     WhichSideliteNextToDoor.SetCurrentAnswer("For Fiberglass Door")
                 Else
@@ -411,7 +411,7 @@ Partial Public Class WindowQuestionFiltering_Unit
             ' The right side is checked after the left, so when both sides hold exterior doors the
             ' right door's material wins.
             If SourceWindow.GetWindowsMulledToRight.Count > 0 AndAlso CC_IsExteriorDoor(SourceWindow.GetWindowsMulledToRight.Item(0)) Then
-                Dim strSash As String = GetQuestionCurrentBackEndValue(SourceWindow.GetWindowsMulledToRight.Item(0), "Unit", "Sash Material", True, "")
+                Dim strSash As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow.GetWindowsMulledToRight.Item(0), "Unit", "Sash Material", True, "")
                 If strSash = "Fiberglass" Then
                     WhichSideliteNextToDoor.SetCurrentAnswer("For Fiberglass Door")
                 Else

@@ -45,14 +45,14 @@ ByRef GlassPreserveNeat As WeltaRia.Question)
 		Dim IsAddtionalRO149Needed As Boolean
 		Dim GlassPriority As List(Of String) = New List(Of String)
 
-		CurrentPerformance = GetQuestionCurrentBackEndValue(SourceWindow, "Performance", "Performance", True, "")
-		CurrentUnitType = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type", True, "")
-		CurrentSashMaterial = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material", True, "")
-		GlassDescription = GetQuestionCurrentBackEndValue(SourceWindow, "Glass", "Glass", True, "")
-		GlassSize = GetQuestionCurrentBackEndValue(SourceWindow, "Glass", "Glass Size", True, "")
-		NumberOfPiecesGlass = GetQuestionCurrentBackEndValue(SourceWindow, "Item Information", "Number of Pieces of Glass Required", True, "")
-		PTACSelected = GetQuestionCurrentBackEndValue(SourceWindow, "PTAC", "PTAC Louver", True, "")
-		Panel = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Style", True, "")
+		CurrentPerformance = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Performance", "Performance", True, "")
+		CurrentUnitType = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type", True, "")
+		CurrentSashMaterial = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material", True, "")
+		GlassDescription = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Glass", "Glass", True, "")
+		GlassSize = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Glass", "Glass Size", True, "")
+		NumberOfPiecesGlass = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Item Information", "Number of Pieces of Glass Required", True, "")
+		PTACSelected = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "PTAC", "PTAC Louver", True, "")
+		Panel = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Style", True, "")
 
 		DaCodeKeyToShow = ""
 		ISNot4500Fixed = CC_Is4500Fixed(SourceWindow)
@@ -130,7 +130,7 @@ ByRef GlassPreserveNeat As WeltaRia.Question)
 				line2 = ""
 				GlassPreserveNeat.HideAllAnswers()
 				For Each Obj_answer In GlassPreserveNeat.Answers
-					line2 = PK_LookupAttribute(SourceWindow, "297", DaCodeKeyToShow, Obj_answer.BackendName, "-")
+					line2 = CommonConstants.PK_LookupAttribute(SourceWindow, "297", DaCodeKeyToShow, Obj_answer.BackendName, "-")
 					If line2 = "True" Then Obj_answer.Visible = True
 				Next
 			End If
@@ -139,7 +139,7 @@ ByRef GlassPreserveNeat As WeltaRia.Question)
 		' A recorded answer is cleared if any Glass sub-unit has an unanswered "Obscure /
 		' Opaque Glass" question. One such sub-unit is enough.
 		If Not GlassPreserveNeat.AnsweredBy = AnsweredBy.None Then
-			For Each GlassWindowChild As WeltaRia.Window In FindSubUnits(SourceWindow, "Glass")
+			For Each GlassWindowChild As WeltaRia.Window In CommonConstants.FindSubUnits(SourceWindow, "Glass")
 				Dim QuestionGroup As QuestionGroup = GlassWindowChild.QuestionGroups.Item("Glass")
 				If Not QuestionGroup Is Nothing Then
 					Dim Question As Question = QuestionGroup.Questions.Item("Obscure / Opaque Glass")
@@ -169,9 +169,9 @@ ByRef GlassPreserveNeat As WeltaRia.Question)
 		' pattern GPI 20 and no internal spacers. The two entries are passed on in the order
 		' they are added.
 		If Not GlassDescription.Contains("Solar Increased Control Low-E") Then
-			If GetGrilleAppBackEndValue(SourceWindow.Grilleapp) = "Performance Divided Lites" Then
+			If CommonConstants.GetGrilleAppBackEndValue(SourceWindow.Grilleapp) = "Performance Divided Lites" Then
 				Dim SpacersQuestion As WeltaRia.Question = SourceWindow.Grilleapp.Questions("Internal Spacers")
-				Dim InternalSpacers As String = GetQuestionCurrentBackEndValue(SpacersQuestion, True, "")
+				Dim InternalSpacers As String = CommonConstants.GetQuestionCurrentBackEndValue(SpacersQuestion, True, "")
 				If SourceWindow.Grillepattern.GPI = 20 And InternalSpacers = "None" Then
 					GlassPriority.Add("Glass Preserve without Neat+ Coating")
 					GlassPriority.Add("Glass Preserve with Neat+ Coating")
@@ -247,13 +247,13 @@ ByRef GlassPreserveNeat As WeltaRia.Question)
 		Dim TempGlassType As String
 		Dim Obj_answer As Answer
 
-		CurrentUnitType = GetQuestionCurrentBackEndValue(Sourcewindow, "Unit", "Unit Type", True, "")
-		CurrentPerformance = GetQuestionCurrentBackEndValue(Sourcewindow, "Performance", "Performance", True, "")
-		CurrentModel = GetQuestionCurrentBackEndValue(Sourcewindow, "Unit", "Model", True, "")
-		CurrentSashMaterial = GetQuestionCurrentBackEndValue(Sourcewindow, "Unit", "Sash Material", True, "")
-		CurrentFrameCode = GetQuestionCurrentBackEndValue(Sourcewindow, "Unit", "Frame Type", True, "")
-		CurrentHinging = GetQuestionCurrentBackEndValue(Sourcewindow, "Unit", "Hinging", True, "")
-		CurrentSpacer = GetQuestionCurrentBackEndValue(Sourcewindow, "Glass", "Glass Spacer", True, "")
+		CurrentUnitType = CommonConstants.GetQuestionCurrentBackEndValue(Sourcewindow, "Unit", "Unit Type", True, "")
+		CurrentPerformance = CommonConstants.GetQuestionCurrentBackEndValue(Sourcewindow, "Performance", "Performance", True, "")
+		CurrentModel = CommonConstants.GetQuestionCurrentBackEndValue(Sourcewindow, "Unit", "Model", True, "")
+		CurrentSashMaterial = CommonConstants.GetQuestionCurrentBackEndValue(Sourcewindow, "Unit", "Sash Material", True, "")
+		CurrentFrameCode = CommonConstants.GetQuestionCurrentBackEndValue(Sourcewindow, "Unit", "Frame Type", True, "")
+		CurrentHinging = CommonConstants.GetQuestionCurrentBackEndValue(Sourcewindow, "Unit", "Hinging", True, "")
+		CurrentSpacer = CommonConstants.GetQuestionCurrentBackEndValue(Sourcewindow, "Glass", "Glass Spacer", True, "")
 
 		IsVinylDirectSet = CC_IsVinylDirectSet(Sourcewindow)
 		IsVistaLuxeDirectSet = CC_IsVistaLuxeDirectSet(Sourcewindow)
@@ -300,7 +300,7 @@ ByRef GlassPreserveNeat As WeltaRia.Question)
 		If CC_IsImpact(Sourcewindow) Then
 			For Each subunit In Sourcewindow.SubUnits
 				If Not subunit.glass Is Nothing AndAlso subunit.glass.Count > 0 Then
-					TempGlassType = GetQuestionCurrentBackEndValue(subunit, "Glass", "Glass Type", True, "")
+					TempGlassType = CommonConstants.GetQuestionCurrentBackEndValue(subunit, "Glass", "Glass Type", True, "")
 					Select Case TempGlassType
 						Case "Lami60"
 						Case "Lami61"
@@ -364,7 +364,7 @@ ByRef GlassPreserveNeat As WeltaRia.Question)
 				' Each answer is shown only when the table 115 lookup for the chosen key
 				' returns exactly "True". AutoAnswerID is never empty here, because the final
 				' Else assigns "I".
-				Line2 = PK_LookupAttribute(Sourcewindow, "115", AutoAnswerID, Obj_answer.BackendName, "-")
+				Line2 = CommonConstants.PK_LookupAttribute(Sourcewindow, "115", AutoAnswerID, Obj_answer.BackendName, "-")
 				If Line2 = "True" Then Obj_answer.Visible = True
 			Next
 		End If

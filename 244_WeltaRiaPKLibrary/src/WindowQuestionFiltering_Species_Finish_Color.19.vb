@@ -29,30 +29,30 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color : Inherits VSA
         Dim slInteriorFinishShortList As New List(Of String)
         Dim slInteriorBarFinishShortList As New List(Of String)
 
-        Dim strSashMaterial As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material", True, "")
+        Dim strSashMaterial As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material", True, "")
 
-        Dim strModel As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model", True, "")
+        Dim strModel As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model", True, "")
 
-        Dim strPanelStyle As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Style", True, "")
+        Dim strPanelStyle As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Style", True, "")
 
-        Dim strPanelType As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Type", True, "")
+        Dim strPanelType As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Type", True, "")
 
-        Dim strPanelGrain As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Grain", True, "")
+        Dim strPanelGrain As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Grain", True, "")
 
-        Dim strUnitType As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type", True, "")
+        Dim strUnitType As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Unit Type", True, "")
 
-        Dim strSideliteOperation As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sidelite Operation", True, "")
+        Dim strSideliteOperation As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sidelite Operation", True, "")
 
-        Dim strSpecies As String = GetQuestionCurrentBackEndValue(SourceWindow, "Species-Finish-Color", "Species", True, "")
+        Dim strSpecies As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Species-Finish-Color", "Species", True, "")
 
-        Dim strSaddleMaterial As String = GetQuestionCurrentBackEndValue(SourceWindow, "Species-Finish-Color", "Saddle Material", True, "")
+        Dim strSaddleMaterial As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Species-Finish-Color", "Saddle Material", True, "")
 
-        Dim strInteriorBarMaterial As String = GetQuestionCurrentBackEndValue(SourceWindow, "Species-Finish-Color", "Interior Bar Material", True, "")
+        Dim strInteriorBarMaterial As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Species-Finish-Color", "Interior Bar Material", True, "")
         ' The casing accessory is read from the parent wrapping, not from the window.
-        Dim strIntCasingAccessories As String = GetQuestionCurrentBackEndValue(SourceWindow.ParentWrapping, "Casing-Jambs-Trim", "Interior Casing/Accessories", True, "")
+        Dim strIntCasingAccessories As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow.ParentWrapping, "Casing-Jambs-Trim", "Interior Casing/Accessories", True, "")
 
-        Dim strComponentPart As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Component Part", True, "")
-        Dim strGrilleApp As String = GetGrilleAppBackEndValue(SourceWindow)
+        Dim strComponentPart As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Component Part", True, "")
+        Dim strGrilleApp As String = CommonConstants.GetGrilleAppBackEndValue(SourceWindow)
 
         Dim blDisplayCriteria As Boolean = False
         Dim blSillNoseVinylFrameStationaryLite As Boolean = False
@@ -159,7 +159,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color : Inherits VSA
         If InteriorBarFinish IsNot Nothing Then
             ' The bar question is shown here early for direct-set PDL units. The hide rules
             ' further down can turn it off again.
-            If (blERDirectSet Or blIsVistaLuxeDirectSet Or blIsVistaLuxeCasementAwningDirectSet) And (GetGrilleAppBackEndValue(SourceWindow) = "Performance Divided Lites") Then
+            If (blERDirectSet Or blIsVistaLuxeDirectSet Or blIsVistaLuxeCasementAwningDirectSet) And (CommonConstants.GetGrilleAppBackEndValue(SourceWindow) = "Performance Divided Lites") Then
                 InteriorBarFinish.Visible = True
             End If
         End If
@@ -246,7 +246,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color : Inherits VSA
 
                     ' This tests the sash question for K-Kron2 but adds it to the frame lists.
                     ' When the test above also held, K-Kron2 appears twice in each list.
-                    If (blIsRadiusHead Or blGeometric Or blTiltTurn Or strModel = "Viewport" Or GetGrilleAppBackEndValue(SourceWindow) = "True Divided Lites") AndAlso InteriorSashFinish.Answers("K-Kron2") IsNot Nothing Then
+                    If (blIsRadiusHead Or blGeometric Or blTiltTurn Or strModel = "Viewport" Or CommonConstants.GetGrilleAppBackEndValue(SourceWindow) = "True Divided Lites") AndAlso InteriorSashFinish.Answers("K-Kron2") IsNot Nothing Then
                         slInteriorFrameFinishLongList.Add("K-Kron2")
                         slInteriorFrameFinishShortList.Add("K-Kron2")
 
@@ -340,7 +340,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color : Inherits VSA
                     ' The sash table depends on the frame's current answer, so the sash choices
                     ' follow the frame. A frame answer matching none of these leaves only the IN9
                     ' table applied above.
-                    strInteriorFrameFinishBackEndValue = GetQuestionCurrentBackEndValue(SourceWindow, "Species-Finish-Color", "Interior Frame Finish", True, "")
+                    strInteriorFrameFinishBackEndValue = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Species-Finish-Color", "Interior Frame Finish", True, "")
 
                     If strUnitType = "Complete Unit" Or strUnitType = "Mull Kit" Then
                         If strInteriorFrameFinishBackEndValue = "Unfinished" Then
@@ -442,11 +442,11 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color : Inherits VSA
 
 #End Region
 
-        Dim strInteriorSashFinishBackEndValue As String = GetQuestionCurrentBackEndValue(SourceWindow, "Species-Finish-Color", "Interior Sash Finish", True, "")
+        Dim strInteriorSashFinishBackEndValue As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Species-Finish-Color", "Interior Sash Finish", True, "")
 
 #Region "Interior Bar Metal"
         'Metal bars on fiberglass windows
-        If ((strUnitType = "Complete Unit" Or strUnitType = "Mull Kit" Or strUnitType = "Sash Only") And strSashMaterial = "Fiberglass" And GetGrilleAppBackEndValue(SourceWindow) = "Performance Divided Lites") Then
+        If ((strUnitType = "Complete Unit" Or strUnitType = "Mull Kit" Or strUnitType = "Sash Only") And strSashMaterial = "Fiberglass" And CommonConstants.GetGrilleAppBackEndValue(SourceWindow) = "Performance Divided Lites") Then
             If InteriorBarFinish IsNot Nothing Then
                 InteriorBarFinish.Visible = True
             End If
@@ -469,7 +469,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color : Inherits VSA
                 End If
             End If
             ValidateFinishAnswersFromTable(SourceWindow, strInteriorBarFinishBackEndValue, InteriorBarFinish)
-        ElseIf (strUnitType = "Complete Unit" Or strUnitType = "Mull Kit") And Not blFiberglass And (blERDirectSet Or blIsVistaLuxeDirectSet Or blIsVistaLuxeCasementAwningDirectSet) And GetGrilleAppBackEndValue(SourceWindow) = "Performance Divided Lites" Then
+        ElseIf (strUnitType = "Complete Unit" Or strUnitType = "Mull Kit") And Not blFiberglass And (blERDirectSet Or blIsVistaLuxeDirectSet Or blIsVistaLuxeCasementAwningDirectSet) And CommonConstants.GetGrilleAppBackEndValue(SourceWindow) = "Performance Divided Lites" Then
             'VinylWindows with PerformanceDividedLites
             strInteriorBarFinishBackEndValue = "IN1"
             ValidateFinishAnswersFromTable(SourceWindow, strInteriorBarFinishBackEndValue, InteriorBarFinish)
@@ -557,7 +557,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color : Inherits VSA
                     ' question. Viewport loses only K-Kron2, and only when the lookup returns
                     ' "True".
                     For Each objAnswer As Answer In InteriorSashFinish.Answers
-                        strIncomingAnswer = PK_LookupAttribute(SourceWindow, "315", strPrimaryDevice, strExteriorAccessories, strInteriorAccessories)
+                        strIncomingAnswer = CommonConstants.PK_LookupAttribute(SourceWindow, "315", strPrimaryDevice, strExteriorAccessories, strInteriorAccessories)
                         If strIncomingAnswer <> "True" Then
                             InteriorSashFinish.Visible = False
                         ElseIf strModel = "Viewport" Then
@@ -576,7 +576,7 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color : Inherits VSA
                     ' With no sash answers, the frame is never hidden here. The lookup arguments
                     ' don't change between passes, so each pass gives the same result.
                     For Each objAnswer As Answer In InteriorSashFinish.Answers
-                        strIncomingAnswer = PK_LookupAttribute(SourceWindow, "315", strPrimaryDevice, strExteriorAccessories, strInteriorAccessories)
+                        strIncomingAnswer = CommonConstants.PK_LookupAttribute(SourceWindow, "315", strPrimaryDevice, strExteriorAccessories, strInteriorAccessories)
                         If strIncomingAnswer <> "True" Then
                             InteriorFrameFinish.Visible = False
                         End If
@@ -654,8 +654,8 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color : Inherits VSA
         If CC_IsCGImyQ(SourceWindow) Then
 
             Dim blIsPanelOnly As Boolean = CC_IsCGImyQPanelOnly(SourceWindow)
-            Dim strConstruction As String = GetQuestionCurrentBackEndValue(SourceWindow, "myQ Pet Portal", "Please select a door panel construction", True, "")
-            Dim strColor As String = GetQuestionCurrentBackEndValue(SourceWindow, "myQ Pet Portal", "What color would you like for the door INTERIOR?", True, "")
+            Dim strConstruction As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "myQ Pet Portal", "Please select a door panel construction", True, "")
+            Dim strColor As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "myQ Pet Portal", "What color would you like for the door INTERIOR?", True, "")
 
 
             If strConstruction.Contains("Extruded") Then
@@ -738,8 +738,8 @@ Partial Public Class WindowQuestionFiltering_Species_Finish_Color : Inherits VSA
                 ' reference value.
                 For Each myWS As Windowset In SourceWindow.ParentWindowset.ParentWindowGroup.WindowSets
                     For Each myWin As Window In myWS.Windows
-                        Dim sInteriorFinishBackEndValue As String = GetQuestionCurrentBackEndValue(myWin, "Species-Finish-Color", "Interior Finish", True, "")
-                        Dim sInteriorFrameFinishBackEndValue As String = GetQuestionCurrentBackEndValue(myWin, "Species-Finish-Color", "Interior Frame Finish", True, "")
+                        Dim sInteriorFinishBackEndValue As String = CommonConstants.GetQuestionCurrentBackEndValue(myWin, "Species-Finish-Color", "Interior Finish", True, "")
+                        Dim sInteriorFrameFinishBackEndValue As String = CommonConstants.GetQuestionCurrentBackEndValue(myWin, "Species-Finish-Color", "Interior Frame Finish", True, "")
                         ' The reference value comes from the first window in the group whose
                         ' Interior Finish is non-empty, or else from its Interior Frame Finish.
                         ' While the reference is still empty, each window is treated as the first.

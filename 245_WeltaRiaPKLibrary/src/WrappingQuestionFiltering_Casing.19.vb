@@ -67,7 +67,7 @@ Partial Public Class WrappingQuestionFiltering_Casing
 
 
         Dim PerimeterPrepQ As Question = SourceWrap.QuestionGroups("Casing-Jambs-Trim").Questions("Replacement Prep")
-        Dim strCurrentPrep As String = CStr(GetQuestionCurrentBackEndValue(PerimeterPrepQ, True))
+        Dim strCurrentPrep As String = CStr(CommonConstants.GetQuestionCurrentBackEndValue(PerimeterPrepQ, True))
 
 
         ' The ElseIf chain sets at most one series flag per window, checked in this order. A
@@ -160,29 +160,29 @@ Partial Public Class WrappingQuestionFiltering_Casing
             End If
         Next
 
-        strCurrentFrame = GetQuestionCurrentBackEndValue(SourceWrap, "Casing-Jambs-Trim", "Jamb Depth", True)
-        strJambBase = GetQuestionCurrentBackEndValue(SourceWrap, "Casing-Jambs-Trim", "Jamb Base", False)
-        strJambDefault = GetQuestionCurrentBackEndValue(SourceWrap, "Casing-Jambs-Trim", "Jamb Default", False)
-        Dim strUnit As String = GetQuestionCurrentBackEndValue(SourceWrap, "Casing-Jambs-Trim", "Display Unit", True) ' 20100913 Added to replace tcUnit.Text
+        strCurrentFrame = CommonConstants.GetQuestionCurrentBackEndValue(SourceWrap, "Casing-Jambs-Trim", "Jamb Depth", True)
+        strJambBase = CommonConstants.GetQuestionCurrentBackEndValue(SourceWrap, "Casing-Jambs-Trim", "Jamb Base", False)
+        strJambDefault = CommonConstants.GetQuestionCurrentBackEndValue(SourceWrap, "Casing-Jambs-Trim", "Jamb Default", False)
+        Dim strUnit As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWrap, "Casing-Jambs-Trim", "Display Unit", True) ' 20100913 Added to replace tcUnit.Text
         ' Which Piece is read from the first window only. This and every other WIDs(0) read expect
         ' the group to hold at least one window.
-        Dim strPiece As String = GetQuestionCurrentBackEndValue(oSMG.WIDs(0), "Unit", "Which Piece", True)
+        Dim strPiece As String = CommonConstants.GetQuestionCurrentBackEndValue(oSMG.WIDs(0), "Unit", "Which Piece", True)
 
         ' 20100913 Added parse to fix Access issue and changed values from old dblJambDepth to strCurrentFrame for parse
         If strCurrentFrame <> "" Then
             ' A blank Jamb Depth, Base or Default stays 0. With a blank Jamb Base, any positive
             ' jamb depth counts as deeper than the base, so the drywall receptor and Frame
             ' Expander answers are hidden for radius series.
-            dblJambDepth = Frac2Num(strCurrentFrame)
+            dblJambDepth = CommonConstants.Frac2Num(strCurrentFrame)
         End If
 
         ' 20100913 Added parse to fix Access issue
         If strJambBase <> "" Then
-            dblBase = Frac2Num(strJambBase)
+            dblBase = CommonConstants.Frac2Num(strJambBase)
         End If
 
         If strJambDefault <> "" Then
-            dblJambDef = Frac2Num(strJambDefault)
+            dblJambDef = CommonConstants.Frac2Num(strJambDefault)
         End If
 
         ' First match wins, so the order sets priority. A radius bow bay or a Head Expander prep
@@ -257,7 +257,7 @@ Partial Public Class WrappingQuestionFiltering_Casing
             InteriorCasing.HideAllAnswers()
 
             For Each InteriorCasingAnswer As Answer In InteriorCasing.Answers
-                Dim strValue As String = PK_LookupAttribute(oSMG.WIDs(0), "137", strInteriorCasing, InteriorCasingAnswer.BackendName, "-")
+                Dim strValue As String = CommonConstants.PK_LookupAttribute(oSMG.WIDs(0), "137", strInteriorCasing, InteriorCasingAnswer.BackendName, "-")
                 If strValue = "True" Then
                     InteriorCasingAnswer.Visible = True
                 End If
@@ -347,8 +347,8 @@ Partial Public Class WrappingQuestionFiltering_Casing
         If InteriorCasingRadiusOnly Is Nothing Then Exit Sub
 
         ' 20091216 Per Paradigm Connect Shared Functions
-        strInteriorCasing = GetQuestionCurrentBackEndValue(SourceWrap, "Casing-Jambs-Trim", "Interior Casing/Accessories", True)
-        strUnitType = GetQuestionCurrentBackEndValue(oSMG.WIDs(0), "Unit", "Unit Type", True)
+        strInteriorCasing = CommonConstants.GetQuestionCurrentBackEndValue(SourceWrap, "Casing-Jambs-Trim", "Interior Casing/Accessories", True)
+        strUnitType = CommonConstants.GetQuestionCurrentBackEndValue(oSMG.WIDs(0), "Unit", "Unit Type", True)
 
         ' 20091216 Recoded from "Component Part" to "Component Part Kit"
         'Only show for profile 8800
@@ -379,7 +379,7 @@ Partial Public Class WrappingQuestionFiltering_Casing
         If CustomInteriorCasing Is Nothing Then Exit Sub
 
         ' 20091216 Per Paradigm Connect Shared Functions
-        strInteriorCasing = GetQuestionCurrentBackEndValue(SourceWrap, "Casing-Jambs-Trim", "Interior Casing/Accessories", True)
+        strInteriorCasing = CommonConstants.GetQuestionCurrentBackEndValue(SourceWrap, "Casing-Jambs-Trim", "Interior Casing/Accessories", True)
         If strInteriorCasing = "Custom" Then CustomInteriorCasing.Visible = True
 
         ' New conmmand to trap for error 3/1/10
@@ -414,7 +414,7 @@ Partial Public Class WrappingQuestionFiltering_Casing
         blnPutty = False
         blnComponentBackOrder = False
         If ApplyInteriorCasing Is Nothing Then Exit Sub
-        strInteriorCasing = GetQuestionCurrentBackEndValue(SourceWrap, "Casing-Jambs-Trim", "Interior Casing/Accessories", True)
+        strInteriorCasing = CommonConstants.GetQuestionCurrentBackEndValue(SourceWrap, "Casing-Jambs-Trim", "Interior Casing/Accessories", True)
 
 
         If CC_IsVinyl(oSMG.WIDs(0)) Then
@@ -435,7 +435,7 @@ Partial Public Class WrappingQuestionFiltering_Casing
 
                     If strSerieName = "Windquest Series" Then blnWindquest = True
                     If strSerieName = "Teutonic Series" Then blnTeutonic = True
-                    strModel = GetQuestionCurrentBackEndValue(oSMG.WIDs(iCounter), "Unit", "Model", True)
+                    strModel = CommonConstants.GetQuestionCurrentBackEndValue(oSMG.WIDs(iCounter), "Unit", "Model", True)
                     ' The doubled quote is an escaped inch mark. strModel is an Object, so this
                     ' compare is resolved at run time under Option Strict Off.
                     If strModel = "Replacement : 3 1/4"" Frame" Then blnPutty = True

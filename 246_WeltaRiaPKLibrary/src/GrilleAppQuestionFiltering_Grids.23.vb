@@ -347,8 +347,8 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                                     ' entered. If the custom profile question is missing, hidden
                                     ' or empty, the size table below maps "Custom" to 9999
                                     ' instead.
-                                    Dim bar As PK3.WeltaRia.Question = oWindow.Grilleapp.Questions("Custom Bar Profile - Interior")
-                                    Dim customBar As PK3.WeltaRia.Question = oWindow.Grilleapp.Questions("Custom Bar Profile# - Interior")
+                                    Dim bar As WeltaRia.Question = oWindow.Grilleapp.Questions("Custom Bar Profile - Interior")
+                                    Dim customBar As WeltaRia.Question = oWindow.Grilleapp.Questions("Custom Bar Profile# - Interior")
                                     If Not bar Is Nothing AndAlso bar.Visible = True AndAlso bar.CurrentStringValue.Length > 0 Then
                                         If Not customBar Is Nothing AndAlso customBar.Visible = True AndAlso customBar.CurrentStringValue.Length > 0 Then
                                             Return customBar.CurrentStringValue

@@ -83,7 +83,7 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
             ' For example, "4 17/32" gives 4.53125, minus one sticking width. An intermediate
             ' member has sticking on both sides, so it loses 4.53125 minus twice the sticking
             ' width.
-            sngStandardStileRailWidth = Frac2Num(strFractionalStileRailWidth) - GetSRPanelStickingWidth(SourceWindow)
+            sngStandardStileRailWidth = CommonConstants.Frac2Num(strFractionalStileRailWidth) - GetSRPanelStickingWidth(SourceWindow)
             If oSubUnit.SubUnitType.ToString.Contains("Intermediate") Then 'If this is an intermediate rail or stile the width needs to be adjusted for the sticking on either side of it.
                 sngStandardStileRailWidth -= GetSRPanelStickingWidth(SourceWindow)
             End If
@@ -95,7 +95,7 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
                 ' Answers whose BackendName contains "Standard" or "Answer" are never picked, even
                 ' when their value matches. "And" does not short-circuit, so all three tests are
                 ' evaluated for every answer.
-                If SinglesAreEqual(sngStandardStileRailWidth, oStandardStileRailWidth.FloatValue) And Not oStandardStileRailWidth.BackendName.Contains("Standard") And Not oStandardStileRailWidth.BackendName.Contains("Answer") Then
+                If CommonConstants.SinglesAreEqual(sngStandardStileRailWidth, oStandardStileRailWidth.FloatValue) And Not oStandardStileRailWidth.BackendName.Contains("Standard") And Not oStandardStileRailWidth.BackendName.Contains("Answer") Then
                     backEndName = oStandardStileRailWidth.BackendName
                     Exit For
                 End If
@@ -118,13 +118,13 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
         Dim strValue As String = ""
 
         'Check For Vista Luxe
-        Dim strModel As String = GetQuestionCurrentBackEndValue(oParent, "Unit", "Model", True)
+        Dim strModel As String = CommonConstants.GetQuestionCurrentBackEndValue(oParent, "Unit", "Model", True)
         'Check for Doors
-        Dim strPanelStyle As String = GetQuestionCurrentBackEndValue(oParent, "Unit", "Panel Style", True)
+        Dim strPanelStyle As String = CommonConstants.GetQuestionCurrentBackEndValue(oParent, "Unit", "Panel Style", True)
         'Get Window Info
-        Dim strSashMaterial As String = GetQuestionCurrentBackEndValue(oParent, "Unit", "Sash Material", True)
-        Dim strSashConstruction As String = GetQuestionCurrentBackEndValue(oParent, "Unit", "Sash Construction", True)
-        Dim strOperation As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Operation", True)
+        Dim strSashMaterial As String = CommonConstants.GetQuestionCurrentBackEndValue(oParent, "Unit", "Sash Material", True)
+        Dim strSashConstruction As String = CommonConstants.GetQuestionCurrentBackEndValue(oParent, "Unit", "Sash Construction", True)
+        Dim strOperation As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Operation", True)
         Dim strDoorSill As String = CustomString("GetDoorSillFromWindowOrWrap", Nothing, SourceWindow)
         Dim lookForExactWidth As Boolean
         Dim folding As Boolean
@@ -251,14 +251,14 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
         Dim strValue As String
 
         'Check For Vista Luxe
-        Dim strModel As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model", True)
+        Dim strModel As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model", True)
         'Check for Doors
-        Dim strPanelStyle As String = GetQuestionCurrentBackEndValue(oParent, "Unit", "Panel Style", True)
+        Dim strPanelStyle As String = CommonConstants.GetQuestionCurrentBackEndValue(oParent, "Unit", "Panel Style", True)
         'Get Window Info
-        Dim strSashMaterial As String = GetQuestionCurrentBackEndValue(oParent, "Unit", "Sash Material", True)
-        Dim strSashConstruction As String = GetQuestionCurrentBackEndValue(oParent, "Unit", "Sash Construction", True)
-        Dim strOperation As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Operation", True)
-        Dim strHinging As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging", True)
+        Dim strSashMaterial As String = CommonConstants.GetQuestionCurrentBackEndValue(oParent, "Unit", "Sash Material", True)
+        Dim strSashConstruction As String = CommonConstants.GetQuestionCurrentBackEndValue(oParent, "Unit", "Sash Construction", True)
+        Dim strOperation As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Operation", True)
+        Dim strHinging As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging", True)
         Dim lookForExactWidth As Boolean
         Dim strDoorSill As String = CustomString("GetDoorSillFromWindowOrWrap", Nothing, SourceWindow)
 
@@ -342,7 +342,7 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
         ' unchanged. Vista Luxe is not excluded, so its "3" or "5" is still adjusted.
         If Not slidingdoor And Not foldingDoor And Not multislide And Not pivotDoor And Not vivante Then
 
-            dblValue = Frac2Num(StrVal)
+            dblValue = CommonConstants.Frac2Num(StrVal)
 
             ' Take off 1/32 when the sash is not wood, or is wood that is not Full Lite, not
             ' Craftsman and not Fixed construction. The "1 Lite Over 1 Lite" with blank
@@ -377,11 +377,11 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
         Dim StrVal As String = ""
 
         'Check For Vista Luxe
-        Dim strModel As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model", True)
+        Dim strModel As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model", True)
         'Check for Doors
-        Dim strPanelStyle As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Style", True)
+        Dim strPanelStyle As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Style", True)
         'Get Window Info
-        Dim strSashMaterial As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material", True)
+        Dim strSashMaterial As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material", True)
         Dim vistaLuxe As Boolean = CC_IsVistaLuxe(oParent)
         Dim vivante As Boolean = CC_IsVivante(oParent)
 
@@ -464,11 +464,11 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
         Dim StrVal As String = ""
 
         'Check For Vista Luxe
-        Dim strModel As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model", True)
+        Dim strModel As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model", True)
         'Check for Doors
-        Dim strPanelStyle As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Style", True)
+        Dim strPanelStyle As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Style", True)
         'Get Window Info
-        Dim strSashMaterial As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material", True)
+        Dim strSashMaterial As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material", True)
         Dim vistaLuxe As Boolean = CC_IsVistaLuxe(oParent)
         Dim vivante As Boolean = CC_IsVivante(oParent)
 

@@ -99,8 +99,8 @@ Partial Public Class WindowDimensionFiltering
         Dim SeriesName As String = SourceWindow.SeriesName
 
         'Get Window Top/Bottom Styles
-        Dim SelectedUnit As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material", True)
-        Dim ExteriorDoorModel As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model", True)
+        Dim SelectedUnit As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Sash Material", True)
+        Dim ExteriorDoorModel As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model", True)
 
         ' FloatCheck stays 0 when there is no parent windowset or no "Number of Panels Wide"
         ' question. It is an Object, so later comparisons and arithmetic on it are late-bound
@@ -121,7 +121,7 @@ Partial Public Class WindowDimensionFiltering
                 'If Fiberglass exterior door than would we use finished header's home run method OR
                 'Our approach for Bays and bows since Bays/bows are arbitrary and layout tables won't solve problem
                 'Get The Call/Stock Height
-                Dim IsCenterPicture As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Center Picture", True)
+                Dim IsCenterPicture As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Center Picture", True)
                 'DH(T) classic masters should use the same settings as DH(T) classic production 06/06/2013
                 '06/13/2014, we need Half Round Picture and 3'4'5' transom's special in master session
                 If SourceWindowset.Windows.Count > 0 AndAlso IsStandardCottage(SourceWindowset.Windows(0)) Then
@@ -216,10 +216,10 @@ Partial Public Class WindowDimensionFiltering
             ElseIf IsExteriorDoor And (SelectedUnit = "Fiberglass" Or SelectedUnit.Contains("Steel")) And IsNewKDoorPanels Then
                 'If Fiberglass exterior door than would we use finished header's home run method
 
-                Dim SelectedPanelType As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Type", False)
-                Dim SelectedPanelGrain As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Grain", True)
-                Dim SelectedPanelStyle As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Style", True)
-                Dim SelectedHinging As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging", True)
+                Dim SelectedPanelType As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Type", False)
+                Dim SelectedPanelGrain As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Grain", True)
+                Dim SelectedPanelStyle As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Panel Style", True)
+                Dim SelectedHinging As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging", True)
 
                 'Quote the selected values before they go into the attribute queries
                 Dim SqlUnit As String = Replace(SelectedUnit, "'", "''")
@@ -496,12 +496,12 @@ Partial Public Class WindowDimensionFiltering
                             ' otherwise the conversion throws. Only rows whose AttrValue is
                             ' exactly "True" count. Widths are compared with SinglesAreEqual
                             ' rather than =, so float rounding does not drop a match.
-                            If SinglesAreEqual(AnswerWidth.FloatValue, CSng(AttribRow("Attr2").ToString())) AndAlso AttribRow("AttrValue").ToString() = "True" Then
+                            If CommonConstants.SinglesAreEqual(AnswerWidth.FloatValue, CSng(AttribRow("Attr2").ToString())) AndAlso AttribRow("AttrValue").ToString() = "True" Then
                                 '##################################################################
                                 'Milenix Special Bow Rules
-                                If WindowType = WindowTypes.ThreePanelBowWindow AndAlso Not SinglesAreEqual(AnswerWidth.FloatValue / 2, CSng(AttribRow("Attr3").ToString())) Then
+                                If WindowType = WindowTypes.ThreePanelBowWindow AndAlso Not CommonConstants.SinglesAreEqual(AnswerWidth.FloatValue / 2, CSng(AttribRow("Attr3").ToString())) Then
                                     Continue For
-                                ElseIf WindowType = WindowTypes.FivePanelBowWindow AndAlso Not SinglesAreEqual(AnswerWidth.FloatValue, CSng(AttribRow("Attr3").ToString())) Then
+                                ElseIf WindowType = WindowTypes.FivePanelBowWindow AndAlso Not CommonConstants.SinglesAreEqual(AnswerWidth.FloatValue, CSng(AttribRow("Attr3").ToString())) Then
                                     Continue For
                                 End If
                                 '##################################################################
@@ -797,7 +797,7 @@ Partial Public Class WindowDimensionFiltering
                 ElseIf IsSwingingDoorTransom And SourceWindow.SeriesName = "VistaLuxe Collection" Then
                     SpecHeight = "1-4"
                 ElseIf IsCGImyQ Then
-                    Dim TopDoorStyle As String = GetQuestionCurrentBackEndValue(SourceWindow, "myQ Pet Portal", "How tall is the door you are replacing?", True)
+                    Dim TopDoorStyle As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "myQ Pet Portal", "How tall is the door you are replacing?", True)
                     ' Each doubled quote inside the literal is one inch mark, so these strings
                     ' must match the question's answer text exactly.
                     If TopDoorStyle = "6' 8""" Then
@@ -891,7 +891,7 @@ Partial Public Class WindowDimensionFiltering
                         ' text shows only the addon.
                         CallWidthAnswer.HelpDescription = StandardSizeText & "W " & Num2Frac(MathHelpers.Round(CallWidthAnswer.FloatValue * FloatCheck + frameWidthAddon, 0.015625, GeneralMath.RoundDirection.Nearest)) & """"
                     ElseIf IsMultiSlide Then
-                        Dim PocketValue As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Pocket", True)
+                        Dim PocketValue As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Pocket", True)
                         Dim NumOfPockets As Integer = 0
                         Select Case PocketValue
                             Case "Pocket on Both Sides"
@@ -927,7 +927,7 @@ Partial Public Class WindowDimensionFiltering
                 ' the drop dimension is hidden.
                 If SourceWindowset.Width > 0 And SourceWindowset.Height > 0 And SourceWindowset.GrowSize Then
                     drop.Visible = True
-                    Dim model As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model", True)
+                    Dim model As String = CommonConstants.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model", True)
                     Dim slidingHeight As Single = -1
                     Dim hasBottomSlidesDoor As Boolean = False
                     Dim hasTopSlidesDoor As Boolean = False
@@ -936,7 +936,7 @@ Partial Public Class WindowDimensionFiltering
                     ' Empty and "SLDT" hinging are skipped before the letter tests. Only an exact
                     ' "S" sets the top flag.
                     For Each w As Window In SourceWindowset.Windows
-                        Dim hinging As String = GetQuestionCurrentBackEndValue(w, "Unit", "Hinging", True)
+                        Dim hinging As String = CommonConstants.GetQuestionCurrentBackEndValue(w, "Unit", "Hinging", True)
                         If Not (hinging = "" Or hinging = "SLDT") Then
                             If hinging.Contains("L") Or hinging.Contains("R") Or hinging.Contains("A") Or _
                                     hinging.Contains("V") Or hinging.Contains("B") Then
@@ -1019,7 +1019,7 @@ Partial Public Class WindowDimensionFiltering
                     'Using Made width make sure that we can add a slider with the given height to fit in it.
                     slidingHeightFractionString = LookupDimAttr(modelSeries, "2", SourceWindowset.Width)
                     If IsVinyl Then
-                        Dim RadiusNumber As Single = Frac2Num(slidingHeightFractionString)
+                        Dim RadiusNumber As Single = CommonConstants.Frac2Num(slidingHeightFractionString)
                         ' The lookup value is read as a radius for vinyl and turned into an arc
                         ' rise over the set width. For example, radius 40 and width 48 give 40 −
                         ' √(1600 − 576) = 8. Non-vinyl units use the looked-up value directly as
@@ -1027,7 +1027,7 @@ Partial Public Class WindowDimensionFiltering
                         slidingHeightNumber = RadiusNumber - Sqrt(RadiusNumber ^ 2 - (SourceWindowset.Width / 2) ^ 2)
                         slidingHeightFractionString = Num2Frac(MathHelpers.Round(slidingHeightNumber, 0.015625, GeneralMath.RoundDirection.Nearest))
                     Else
-                        slidingHeightNumber = Frac2Num(slidingHeightFractionString)
+                        slidingHeightNumber = CommonConstants.Frac2Num(slidingHeightFractionString)
                     End If
                     ' The shared Standard Drop answer is rewritten on every run. drop.Value is
                     ' only updated when Standard Drop is the current answer, so a chosen fixed

@@ -322,9 +322,9 @@ Partial Public Class TaldaNix_2021
         Dim MinChildIntGlassHeight As Single
         Dim UpchargePercent As Single
         Dim PercentageEaWallRemoved As Single
-        Dim NewSU As WeltaRia.SubUnit
-        Dim NewSashSU As WeltaRia.SubUnit
-        Dim NewGlassSU As WeltaRia.SubUnit
+        Dim NewSU As AWindow
+        Dim NewSashSU As AWindow
+        Dim NewGlassSU As AWindow
         Dim WoodThickness As Single
         Dim GlassThickness As Single
         Dim GlassWidthStartPos As Single
@@ -335,7 +335,7 @@ Partial Public Class TaldaNix_2021
         Dim SashMinimumWood As Single
         Dim tempFloat As Single
         Dim GlassSpacer As Single
-        Dim tempSashSU As WeltaRia.SubUnit
+        Dim tempSashSU As AWindow
         Dim RightHingeHalftone As Single
         Dim LeftHingeHalftone As Single
         Dim FixedHCHalftone As Single
@@ -345,7 +345,7 @@ Partial Public Class TaldaNix_2021
         Dim FrameVCHalftone As Single
         Dim oWindowSet As WeltaRia.WindowSet
         Dim ScreenGrain As String
-        Dim FrameAndSashSU As WeltaRia.SubUnit
+        Dim FrameAndSashSU As AWindow
         Dim CS_CurrentValue As String
         Dim SashGlassStartPos As Single
         Dim SashThickness As Single

@@ -3,8 +3,8 @@ Imports WeltaRia
 Imports WeltaRia.CloneHelpers
 Imports WeltaRia.Data
 Imports ZALDETIA.SharedLibrary
-Imports ZALDETIA.SharedLibrary.ContextHelpers
-Imports ZALDETIA.SharedLibrary.Data
+Imports SharedLibrary.ContextHelpers
+Imports SharedLibrary.Data
 Partial Public Class TaldaNix_2021
     Inherits VSAPKLibrary
 #Region "Component Parts Prices"

@@ -265,7 +265,7 @@ Partial Public Class TaldaNix_2021
             If blnComponentParts_GlazingBead = True Then '12/02/2016 REVISE OLD CODE.
                 lngLength1 = 0
                 Dim strSubUnitType As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Sub Unit Type", True)
-                Dim lite As WeltaRia.SubUnit
+                Dim lite As AWindow
                 For Each lite In CommonConstants.FindSubUnits(oWindow, "Glass")
                     If strWhichPiece = "Complete Set" Then
                         lngLength1 = lngLength1 + (((lite.Width + lite.Height) * 2) / 12)

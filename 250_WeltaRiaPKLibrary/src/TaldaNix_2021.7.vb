@@ -8,7 +8,7 @@ Imports ZALDETIA.UIInterface
 Imports ZALDETIA.PricingInterface
 Imports ZALDETIA.CommonInterface
 Imports WeltaRia.VSACommon
-Imports ZALDETIA.SharedLibrary.MathHelpers
+Imports SharedLibrary.MathHelpers
 
 Partial Public Class TaldaNix_2021
     Inherits VSAPKLibrary
@@ -212,7 +212,7 @@ Partial Public Class TaldaNix_2021
             ' The pocket replacement size is (width + 0.5) + (height + 0.5), rounded to the
             ' nearest 1. For example, 30 by 48 gives 79.
             oResult = oWindow.Width + 0.5 + (oWindow.Height + 0.5)
-            oResult = ZALDETIA.SharedLibrary.MathHelpers.Round(oResult, 1.0F, RoundDirection.Nearest)
+            oResult = SharedLibrary.MathHelpers.Round(oResult, 1.0F, RoundDirection.Nearest)
             ' figured out the mew area to provide for the new screen.
             oLookupSecond = fullmodel
             If bIsCasement Then
@@ -280,7 +280,7 @@ Partial Public Class TaldaNix_2021
                             ' The per-unit rate is multiplied by the rounded size, then rounded to
                             ' the nearest 0.05. For example, a rate of 0.5 times 79 gives 39.5.
                             temp = BuyoutStatScreen * oResult
-                            temp = ZALDETIA.SharedLibrary.MathHelpers.Round(temp, 0.05, RoundDirection.Nearest)
+                            temp = SharedLibrary.MathHelpers.Round(temp, 0.05, RoundDirection.Nearest)
 
                             ExtraStatScreen = temp
 

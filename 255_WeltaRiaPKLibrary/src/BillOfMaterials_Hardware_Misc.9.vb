@@ -106,7 +106,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                         If bIsRISO And oGlass.SubUnitName = "Upper Glass" Then
 
 
-                            Dim gSquare As New EightySeries.GeneralShapeParametric
+                            Dim gSquare As New GeneralShapeParametric
                             Dim rWindow As New WeltaRia.Window
                             gSquare.Shape = ExtendedShapes.GeneralShapeParametric
                             gSquare.StartX = oGlass.StartX

@@ -103,32 +103,32 @@ Partial Public Class BillOfMaterials_Frame_Sash
         ' becomes Miter instead of failing.
         Select Case RectHead
             Case "LapHeadThrough"
-                MilledComps.RectHead = CalcComLengthHelpers.ConstructionType.LapHeadThrough
+                MilledComps.RectHead = ConstructionType.LapHeadThrough
             Case "LapSillThrough"
-                MilledComps.RectHead = CalcComLengthHelpers.ConstructionType.LapSillThrough
+                MilledComps.RectHead = ConstructionType.LapSillThrough
             Case "LapSideThrough"
-                MilledComps.RectHead = CalcComLengthHelpers.ConstructionType.LapSideThrough
+                MilledComps.RectHead = ConstructionType.LapSideThrough
             Case "Miter"
-                MilledComps.RectHead = CalcComLengthHelpers.ConstructionType.Miter
+                MilledComps.RectHead = ConstructionType.Miter
             Case Else
-                MilledComps.RectHead = CalcComLengthHelpers.ConstructionType.Miter
+                MilledComps.RectHead = ConstructionType.Miter
         End Select
 
         Select Case RectSill
             Case "LapHeadThrough"
-                MilledComps.RectSill = CalcComLengthHelpers.ConstructionType.LapHeadThrough
+                MilledComps.RectSill = ConstructionType.LapHeadThrough
 
             Case "LapSillThrough"
-                MilledComps.RectSill = CalcComLengthHelpers.ConstructionType.LapSillThrough
+                MilledComps.RectSill = ConstructionType.LapSillThrough
 
             Case "LapSideThrough"
-                MilledComps.RectSill = CalcComLengthHelpers.ConstructionType.LapSideThrough
+                MilledComps.RectSill = ConstructionType.LapSideThrough
 
             Case "Miter"
-                MilledComps.RectSill = CalcComLengthHelpers.ConstructionType.Miter
+                MilledComps.RectSill = ConstructionType.Miter
 
             Case Else
-                MilledComps.RectSill = CalcComLengthHelpers.ConstructionType.Miter
+                MilledComps.RectSill = ConstructionType.Miter
         End Select
 
         Return MilledComps
@@ -368,32 +368,32 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
         Select Case RectHead
             Case "LapHeadThrough"
-                MilledComps.RectHead = CalcComLengthHelpers.ConstructionType.LapHeadThrough
+                MilledComps.RectHead = ConstructionType.LapHeadThrough
             Case "LapSillThrough"
-                MilledComps.RectHead = CalcComLengthHelpers.ConstructionType.LapSillThrough
+                MilledComps.RectHead = ConstructionType.LapSillThrough
             Case "LapSideThrough"
-                MilledComps.RectHead = CalcComLengthHelpers.ConstructionType.LapSideThrough
+                MilledComps.RectHead = ConstructionType.LapSideThrough
             Case "Miter"
-                MilledComps.RectHead = CalcComLengthHelpers.ConstructionType.Miter
+                MilledComps.RectHead = ConstructionType.Miter
             Case Else
-                MilledComps.RectHead = CalcComLengthHelpers.ConstructionType.Miter
+                MilledComps.RectHead = ConstructionType.Miter
         End Select
 
         Select Case RectSill
             Case "LapHeadThrough"
-                MilledComps.RectSill = CalcComLengthHelpers.ConstructionType.LapHeadThrough
+                MilledComps.RectSill = ConstructionType.LapHeadThrough
 
             Case "LapSillThrough"
-                MilledComps.RectSill = CalcComLengthHelpers.ConstructionType.LapSillThrough
+                MilledComps.RectSill = ConstructionType.LapSillThrough
 
             Case "LapSideThrough"
-                MilledComps.RectSill = CalcComLengthHelpers.ConstructionType.LapSideThrough
+                MilledComps.RectSill = ConstructionType.LapSideThrough
 
             Case "Miter"
-                MilledComps.RectSill = CalcComLengthHelpers.ConstructionType.Miter
+                MilledComps.RectSill = ConstructionType.Miter
 
             Case Else
-                MilledComps.RectSill = CalcComLengthHelpers.ConstructionType.Miter
+                MilledComps.RectSill = ConstructionType.Miter
         End Select
 
         Return MilledComps

@@ -122,7 +122,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
 		GlassWindow = Nothing
 		' Only the first "Glass" sub-unit is kept; the loop exits after it.
-		For Each oGlazingSeal In FindSubUnits(oWindow, "Glass")
+		For Each oGlazingSeal In CommonConstants.FindSubUnits(oWindow, "Glass")
 			GlassWindow = oGlazingSeal
 			Exit For
 		Next

@@ -54,7 +54,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         ' "Sash - Top" takes the first Glass sub-unit and "Sash - Bottom" the second. oBotSash
         ' holds whichever one matches this assembly, and every later width, height and radius
         ' is read from it.
-        For Each osubWindow As WeltaRia.AWindow In ZALDETIA.CDesignPlus.CommonConstants.FindSubUnits(oWindow, "Glass")
+        For Each osubWindow As WeltaRia.AWindow In CommonConstants.FindSubUnits(oWindow, "Glass")
             i += 1
             Select Case oAssembly.Name
                 Case "Sash - Top"

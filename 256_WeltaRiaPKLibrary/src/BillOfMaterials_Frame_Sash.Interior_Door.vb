@@ -23,8 +23,8 @@ Partial Public Class BillOfMaterials_Frame_Sash
         Dim oSashList As WindowList
         Dim sMultiSlabName As String = ""
 
-        sHingeType = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Hinging", True)
-        sOperType = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Operation", True)
+        sHingeType = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Hinging", True)
+        sOperType = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Operation", True)
         ' Stays 0 when there is no parent windowset or the layout question is not defined, so the
         ' door is treated as a single slab.
         rPanelCount = 0
@@ -69,7 +69,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 End Select
             End If
         End If
-        sHingeDir = PK_LookupAttribute(oWindow, "202", sHingeType, sMultiSlabName, sOperType)
+        sHingeDir = CommonConstants.PK_LookupAttribute(oWindow, "202", sHingeType, sMultiSlabName, sOperType)
 
         Return sHingeDir
     End Function
@@ -122,8 +122,8 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
         'the head is only extended across the doors when the frame depth and hinge config match, otherwise the frame member lengths would not match up
         bIsXODoor = CC_IsExteriorDoor(CType(oWindow, Window))
-        strHingeConfig = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Operation", True)
-        strFrameThickness = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Frame Thickness", True)
+        strHingeConfig = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Operation", True)
+        strFrameThickness = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Frame Thickness", True)
         ' jamb && heritage series && inswing
         '     head; cascade the contribution of the mulled window sizes
         If ((strPartType = "Jamb") Or (strPartType = "Extension Jamb")) And (strOrientation = "Head") And (bIsXODoor) And _
@@ -153,8 +153,8 @@ Partial Public Class BillOfMaterials_Frame_Sash
                                     'all aligned doors may not have the same width or the mull may be factory steel stiffener; bi-part door system
                                     '     both conditions must match to create the contributions to the frame pieces
                                     If oTestWindow.Shape = WindowTypes.Rectangular And oTestWindow.StartY = oLeftWindow.StartY And oTestWindow.EndY = oLeftWindow.EndY Then
-                                        If CC_IsExteriorDoor(CType(oTestWindow, Window)) AndAlso GetQuestionCurrentBackEndValue(oTestWindow, "Unit", "Operation", True) = "Inswing" AndAlso _
-                                        GetQuestionCurrentBackEndValue(oTestWindow, "Unit", "Frame Thickness", True) = strFrameThickness AndAlso _
+                                        If CC_IsExteriorDoor(CType(oTestWindow, Window)) AndAlso CommonConstants.GetQuestionCurrentBackEndValue(oTestWindow, "Unit", "Operation", True) = "Inswing" AndAlso _
+                                        CommonConstants.GetQuestionCurrentBackEndValue(oTestWindow, "Unit", "Frame Thickness", True) = strFrameThickness AndAlso _
                                         oTestWindow.SeriesName = "Heritage Series" Then
                                             oList.Insert(0, oTestWindow)
                                         End If
@@ -182,8 +182,8 @@ Partial Public Class BillOfMaterials_Frame_Sash
                                     'all aligned doors may not have the same width or the mull may be factory steel stiffener; bi-part door system
                                     '     both conditions must match to create the contributions to the frame pieces
                                     If oTestWindow.Shape = WindowTypes.Rectangular And oTestWindow.StartY = oRightWindow.StartY And oTestWindow.EndY = oRightWindow.EndY Then
-                                        If CC_IsExteriorDoor(CType(oTestWindow, Window)) AndAlso GetQuestionCurrentBackEndValue(oTestWindow, "Unit", "Operation", True) = "Inswing" AndAlso _
-                                        GetQuestionCurrentBackEndValue(oTestWindow, "Unit", "Frame Thickness", True) = strFrameThickness AndAlso _
+                                        If CC_IsExteriorDoor(CType(oTestWindow, Window)) AndAlso CommonConstants.GetQuestionCurrentBackEndValue(oTestWindow, "Unit", "Operation", True) = "Inswing" AndAlso _
+                                        CommonConstants.GetQuestionCurrentBackEndValue(oTestWindow, "Unit", "Frame Thickness", True) = strFrameThickness AndAlso _
                                         oTestWindow.SeriesName = "Heritage Series" Then
                                             oList.Add(oTestWindow)
                                         End If
@@ -247,14 +247,14 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     ' end window.
                     For Each oLeftMullGeneric In oLeftWindow.LeftMulls
                         'line up mulls are always in line of sight at the sill
-                        If oLeftMullGeneric.MullType <> MullTypes.None AndAlso (SinglesAreEqual(oLeftMullGeneric.StartY, oWindow.StartY) Or _
+                        If oLeftMullGeneric.MullType <> MullTypes.None AndAlso (CommonConstants.SinglesAreEqual(oLeftMullGeneric.StartY, oWindow.StartY) Or _
                         (oLeftMullGeneric.StartY < oWindow.StartY)) Then
                             'at the sill
                             If oLeftMull Is Nothing Then oLeftMull = oLeftMullGeneric
 
                             bTest = False
                             For Each oTestWindow As AWindow In oLeftMullGeneric.LeftWindows
-                                If SinglesAreEqual(oTestWindow.StartY, oWindow.StartY) Then
+                                If CommonConstants.SinglesAreEqual(oTestWindow.StartY, oWindow.StartY) Then
                                     ' Any mull type with an aligned window marks the side valid.
                                     ' Only a factory vinyl mull adds the window, so the walk stops
                                     ' at any other mull type.
@@ -293,14 +293,14 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 If oRightWindow.RightMulls.Count > 0 Then
                     For Each oRightMullGeneric In oRightWindow.RightMulls
                         'line up mulls are always in line of sight at the sill
-                        If oRightMullGeneric.MullType <> MullTypes.None AndAlso (SinglesAreEqual(oRightMullGeneric.StartY, oWindow.StartY) Or _
+                        If oRightMullGeneric.MullType <> MullTypes.None AndAlso (CommonConstants.SinglesAreEqual(oRightMullGeneric.StartY, oWindow.StartY) Or _
                         (oRightMullGeneric.StartY < oWindow.StartY)) Then
                             'at the sill
                             If oRightMull Is Nothing Then oRightMull = oRightMullGeneric
 
                             bTest = False
                             For Each oTestWindow As AWindow In oRightMullGeneric.RightWindows
-                                If SinglesAreEqual(oTestWindow.StartY, oWindow.StartY) Then
+                                If CommonConstants.SinglesAreEqual(oTestWindow.StartY, oWindow.StartY) Then
                                     If oRightMullGeneric.MullType = MullTypes.FactoryVinyl Then
                                         oWList.Add(oTestWindow)
                                     End If
@@ -371,14 +371,14 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     For Each oLeftMullGeneric In oLeftWindow.LeftMulls
                         'line up mulls are always in line of sight at the sill
                         If (oLeftMullGeneric.MullType = MullTypes.FactoryVinyl Or oLeftMullGeneric.MullType = MullTypes.Steel) AndAlso _
-                        (SinglesAreEqual(oLeftMullGeneric.StartY, oWindow.StartY) Or (oLeftMullGeneric.StartY < oWindow.StartY)) Then
+                        (CommonConstants.SinglesAreEqual(oLeftMullGeneric.StartY, oWindow.StartY) Or (oLeftMullGeneric.StartY < oWindow.StartY)) Then
                             'at the sill
                             If oLeftMull Is Nothing Then oLeftMull = oLeftMullGeneric
 
                             ' Any window whose StartY matches the door's sill joins the list,
                             ' whichever of the two mull types joins it.
                             For Each oTestWindow As AWindow In oLeftMullGeneric.LeftWindows
-                                If SinglesAreEqual(oTestWindow.StartY, oWindow.StartY) Then
+                                If CommonConstants.SinglesAreEqual(oTestWindow.StartY, oWindow.StartY) Then
                                     oWList.Insert(0, oTestWindow)
                                     bLeftValid = True
                                     bOuterDoorFrameLeft = False
@@ -406,11 +406,11 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     For Each oRightMullGeneric In oRightWindow.RightMulls
                         'line up mulls are always in line of sight at the sill
                         If (oRightMullGeneric.MullType = MullTypes.FactoryVinyl Or oRightMullGeneric.MullType = MullTypes.Steel) AndAlso _
-                        (SinglesAreEqual(oRightMullGeneric.StartY, oWindow.StartY) Or (oRightMullGeneric.StartY < oWindow.StartY)) Then
+                        (CommonConstants.SinglesAreEqual(oRightMullGeneric.StartY, oWindow.StartY) Or (oRightMullGeneric.StartY < oWindow.StartY)) Then
                             'at the sill
                             If oRightMull Is Nothing Then oRightMull = oRightMullGeneric
                             For Each oTestWindow As AWindow In oRightMullGeneric.RightWindows
-                                If SinglesAreEqual(oTestWindow.StartY, oWindow.StartY) Then
+                                If CommonConstants.SinglesAreEqual(oTestWindow.StartY, oWindow.StartY) Then
                                     oWList.Add(oTestWindow)
                                     bRightValid = True
                                     bOuterDoorFrameRight = False

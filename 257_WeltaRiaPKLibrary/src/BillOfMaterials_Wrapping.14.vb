@@ -1458,7 +1458,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                         ' The description shows the face width rounded to the
                                         ' nearest 1/64 (0.015625): 2.04 becomes 131/64 =
                                         ' 2.046875.
-                                        Dim strFaceWidth As String = Num2Frac(SharedLibrary.MathHelpers.Round(clsAdapterSettings.FaceWidth, 0.015625, GeneralMath.RoundDirection.Nearest)) & """"
+                                        Dim strFaceWidth As String = CommonConstants.Num2Frac(SharedLibrary.MathHelpers.Round(clsAdapterSettings.FaceWidth, 0.015625, GeneralMath.RoundDirection.Nearest)) & """"
                                         strAdapterDescription = strFaceWidth & " " & strAdapterDescription
                                     End If
                                     If clsAdapterSettings.AddToFrame Then
@@ -1511,7 +1511,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                         oMInstList.Add(New MultilevelBomInstruction("Apply Drywall Return Kerf", "Yes"))
                                     End If
                                     oMInstList.Add(New MultilevelBomInstruction("Face Width", CStr(clsExtJambSettings.FaceWidth)))
-                                    Dim strJambFaceWidth As String = Num2Frac(SharedLibrary.MathHelpers.Round(clsExtJambSettings.FaceWidth, 0.015625, GeneralMath.RoundDirection.Nearest)) & """"
+                                    Dim strJambFaceWidth As String = CommonConstants.Num2Frac(SharedLibrary.MathHelpers.Round(clsExtJambSettings.FaceWidth, 0.015625, GeneralMath.RoundDirection.Nearest)) & """"
                                     Dim strJambDescription As String = BOM_CreatePartDescription(strJambFaceWidth & " " & strJambPartType, strSpecies, "", strOrientation, False)
                                     ' Every jamb carries the complete-set name plus a per-side
                                     ' name.
@@ -1963,7 +1963,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                 End Select
                                 If dFillerPartWidth > 0 Then
                                     oMInstList.Add(New MultilevelBomInstruction("Part Width", CStr(dFillerPartWidth)))
-                                    Dim strFillerWidth As String = Num2Frac(dFillerPartWidth) & """"
+                                    Dim strFillerWidth As String = CommonConstants.Num2Frac(dFillerPartWidth) & """"
                                     strFillerDescription = strFillerWidth & " " & strFillerDescription
                                 End If
                                 strFillerDescription = BOM_CreatePartDescription(strFillerDescription, strSpecies, "", strFillerOrientation, False)

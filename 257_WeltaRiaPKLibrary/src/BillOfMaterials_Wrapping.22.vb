@@ -274,7 +274,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                 ' text reaches a profile below only if it matches one of the
                                 ' listed widths exactly.
                                 spreadMullCover1_Virtual_InteriorMullCoverWidth = jambDepth_Num - spreadMullCasing_Length
-                                Dim spreadMullCasing As String = Num2Frac(spreadMullCover1_Virtual_InteriorMullCoverWidth) & """"
+                                Dim spreadMullCasing As String = CommonConstants.Num2Frac(spreadMullCover1_Virtual_InteriorMullCoverWidth) & """"
                                 spreadMullCasing_Virtual_Width = Replace(spreadMullCasing_Virtual_Width, "Flush", spreadMullCasing)
                             End If
                             Dim mullCasing_Width As String = spreadMullCasing_Virtual_Width
@@ -769,7 +769,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                                 MullCoverSpecies = "4858"
                                                 ' The filler name is Num2Frac of its width, an inch
                                                 ' mark, then "Extension Jamb Filler".
-                                                Dim partName As String = Num2Frac(MullInstructionList_TheAdditionalWidth) & """ " & question
+                                                Dim partName As String = CommonConstants.Num2Frac(MullInstructionList_TheAdditionalWidth) & """ " & question
                                                 MullInstructionList.Add(New MultilevelBomInstruction("Part Width", MullInstructionList_TheAdditionalWidth))
                                                 MullInstructionList.Add(New MultilevelBomInstruction("Species", "Pine"))
                                                 MullInstructionList.Add(New MultilevelBomInstruction("Cut Length", itemPosition - 0.28125))

@@ -35,12 +35,12 @@ Partial Public Class BillOfMaterials_Wrapping
         ' on this mull. With no units the text stays empty.
         If (DV.oWList_All.Count > 0) Then
             'load frame thickness from steel parameter list.
-            strJambDepth = GetQuestionCurrentBackEndValue(CType(DV.oWList_All(0).ParentWrapping, VSAWrapping), "Casing-Jambs-Trim", "Jamb Depth", True)
+            strJambDepth = CommonConstants.GetQuestionCurrentBackEndValue(CType(DV.oWList_All(0).ParentWrapping, VSAWrapping), "Casing-Jambs-Trim", "Jamb Depth", True)
         End If
 
         ' Later tests compare this value exactly against sixteenths such as 4.5625. Sixteenths are
         ' exact in binary, so those matches hold.
-        Dim sJambDepth As Single = CType(Frac2Num(strJambDepth), Single)
+        Dim sJambDepth As Single = CType(CommonConstants.Frac2Num(strJambDepth), Single)
 
         'INITIALIZE VARIABLES
         Dim blnIsBuiltSurfaceB As Boolean = False
@@ -76,7 +76,7 @@ Partial Public Class BillOfMaterials_Wrapping
                 FloatOverlapDimension = Math.Min(Math.Max(oW_OpposUnit.StartY, oW_OpposUnit.EndY), Math.Max(oWindow.StartY, oWindow.EndY)) - Math.Max(Math.Min(oW_OpposUnit.StartY, oW_OpposUnit.EndY), Math.Min(oWindow.StartY, oWindow.EndY))
             End If
 
-            If (Not SinglesAreEqual(FloatOverlapDimension, 0) AndAlso FloatOverlapDimension > 0) Then
+            If (Not CommonConstants.SinglesAreEqual(FloatOverlapDimension, 0) AndAlso FloatOverlapDimension > 0) Then
                 ' Despite its name, this list holds only opposite-side units that overlap this
                 ' one. Its Count is the total that the counters below are matched against.
                 oWListCurrentSurface.Add(oW_OpposUnit)
@@ -96,11 +96,11 @@ Partial Public Class BillOfMaterials_Wrapping
         'The Profile depth for Unit does not change at all for these cases when Jamb Depth 5/8" or 7/8"  is selected
         Dim currentUnit As AWindow
         For Each currentUnit In oWListCurrentSurface
-            Dim strUnitOperation As String = GetQuestionCurrentBackEndValue(currentUnit, "Unit", "Operation", True)
-            Dim strSidelitedOperation As String = GetQuestionCurrentBackEndValue(currentUnit, "Unit", "Sidelite Operation", True)
-            Dim strFTUnit As String = GetQuestionCurrentBackEndValue(currentUnit, "Unit", "Frame Thickness", True)
-            Dim strModel As String = GetQuestionCurrentBackEndValue(currentUnit, "Unit", "Model", True)
-            Dim strFrameType As String = GetQuestionCurrentBackEndValue(currentUnit, "Unit", "Frame Type", True)
+            Dim strUnitOperation As String = CommonConstants.GetQuestionCurrentBackEndValue(currentUnit, "Unit", "Operation", True)
+            Dim strSidelitedOperation As String = CommonConstants.GetQuestionCurrentBackEndValue(currentUnit, "Unit", "Sidelite Operation", True)
+            Dim strFTUnit As String = CommonConstants.GetQuestionCurrentBackEndValue(currentUnit, "Unit", "Frame Thickness", True)
+            Dim strModel As String = CommonConstants.GetQuestionCurrentBackEndValue(currentUnit, "Unit", "Model", True)
+            Dim strFrameType As String = CommonConstants.GetQuestionCurrentBackEndValue(currentUnit, "Unit", "Frame Type", True)
 
             ' Only Ultra and complementary VistaLuxe units feed the counters. Units of other
             ' series still sit in the list and raise its Count.
@@ -189,12 +189,12 @@ Partial Public Class BillOfMaterials_Wrapping
 #Region "X Location of Unique Condition"
         If oWindow IsNot Nothing Then
             'Get the Fixed-Unit ProfileWithPrefix
-            Dim sFUnit_Operation As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Operation", True)
-            Dim sFUnit_SideliteOperation As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Sidelite Operation", True)
-            Dim sFUnit_FrameThickness As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Frame Thickness", True)
-            Dim sFUnit_Model As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True)
-            Dim sFUnit_FrameType As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Frame Type", True)
-            Dim sFUnit_CladProfile As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Clad Profile", True)
+            Dim sFUnit_Operation As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Operation", True)
+            Dim sFUnit_SideliteOperation As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Sidelite Operation", True)
+            Dim sFUnit_FrameThickness As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Frame Thickness", True)
+            Dim sFUnit_Model As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True)
+            Dim sFUnit_FrameType As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Frame Type", True)
+            Dim sFUnit_CladProfile As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Clad Profile", True)
             Dim sFrameType As String = WoodAddExtensionJambParts_GetUnitProfileWithPrefix(oWindow)
 
             If ((oWindow.SeriesName = "VistaLuxe Collection") And (Not CC_IsComplementaryProducts(oWindow))) Then

@@ -38,7 +38,7 @@ Partial Public Class BillOfMaterials_Wrapping
         Dim dPartQty As Integer
         ' This angle label is appended only to the interior and exterior cover descriptions.
         ' Filler and PVC cover descriptions do not carry it.
-        Dim sObsListInt As String = Num2Frac(dAngle) & " Degree "
+        Dim sObsListInt As String = CommonConstants.Num2Frac(dAngle) & " Degree "
         If bIsCSBow Then
             sObsListInt &= "Bow"
         End If
@@ -153,7 +153,7 @@ Partial Public Class BillOfMaterials_Wrapping
         ' example, 2.052 becomes 2.046875 and 2.173 becomes 2.171875. Cut lengths and the coil
         ' stock widths below are written without rounding.
         dCoverThickness = GeneralMath.Round(dCoverThickness, 0.015625F, GeneralMath.RoundDirection.Nearest)
-        sTmpPartWidth = Num2Frac(dCoverThickness) & """"
+        sTmpPartWidth = CommonConstants.Num2Frac(dCoverThickness) & """"
         oPart = New MultilevelBomPart(sTmpPartNumber, 1)
         oPart.Description = "Interior Mull Cover " & oMull.MullOrientation.ToString & " " & sObsListInt
         AddNewPartInstruction(oPart, oMullAssembly, "Profile", sTmpPartNumber)

@@ -22,30 +22,30 @@ Partial Public Class BillOfMaterials_Wrapping
         ' before any part is added.
         Dim wdwOn As AWindow = common.Windows(0)
         Dim IsRP as Boolean = True
-        Dim extColor As String = GetQuestionCurrentBackEndValue(wdwOn, "Species-Finish-Color", "Exterior Color", True)
+        Dim extColor As String = CommonConstants.GetQuestionCurrentBackEndValue(wdwOn, "Species-Finish-Color", "Exterior Color", True)
 
-        Dim intrFinish As String = GetQuestionCurrentBackEndValue(wdwOn, "Species-Finish-Color", "Interior Finish", True)
-        Dim intrColor As String = GetQuestionCurrentBackEndValue(wdwOn, "Species-Finish-Color", "Interior Color", True)
-        Dim extCoatColor As String = GetQuestionCurrentBackEndValue(wdwOn, _
+        Dim intrFinish As String = CommonConstants.GetQuestionCurrentBackEndValue(wdwOn, "Species-Finish-Color", "Interior Finish", True)
+        Dim intrColor As String = CommonConstants.GetQuestionCurrentBackEndValue(wdwOn, "Species-Finish-Color", "Interior Color", True)
+        Dim extCoatColor As String = CommonConstants.GetQuestionCurrentBackEndValue(wdwOn, _
                                                                       "Species-Finish-Color", _
                                                                       "Exterior Coating Color", _
                                                                       IsRP)
 
-        Dim JamHeadSAppSpecie As String = GetQuestionCurrentBackEndValue(wdwOn, _
+        Dim JamHeadSAppSpecie As String = CommonConstants.GetQuestionCurrentBackEndValue(wdwOn, _
                                                                           "Species-Finish-Color", _
                                                                           "Extension Jamb & Head and/or Seat Board Species", _
                                                                           IsRP)
 
 
-        Dim JamHeadSAppFinish As String = GetQuestionCurrentBackEndValue(wdwOn, _
+        Dim JamHeadSAppFinish As String = CommonConstants.GetQuestionCurrentBackEndValue(wdwOn, _
                                                                           "Species-Finish-Color", _
                                                                           "Extension Jamb & Head and/or Seat Board Finish", _
                                                                           IsRP)
-        Dim JamHeadSAppColor As String = GetQuestionCurrentBackEndValue(wdwOn, _
+        Dim JamHeadSAppColor As String = CommonConstants.GetQuestionCurrentBackEndValue(wdwOn, _
                                                               "Species-Finish-Color", _
                                                               "Extension Jamb & Head and/or Seat Board Color", _
                                                               IsRP)
-        Dim JamHeadSAppColorCustom As String = GetQuestionCurrentBackEndValue(wdwOn, _
+        Dim JamHeadSAppColorCustom As String = CommonConstants.GetQuestionCurrentBackEndValue(wdwOn, _
                                                               "Species-Finish-Color", _
                                                               "Custom Ext. Jamb & Head and/or Seat Board Color", _
                                                               IsRP)
@@ -57,7 +57,7 @@ Partial Public Class BillOfMaterials_Wrapping
         Dim IsDHBay As Boolean = CC_IsDoubleHungBay(CType(common.Windows(0), Window))
         Dim IsSGHBay As Boolean = CC_IsSingleHungBay(CType(common.Windows(0), Window))
 
-        Dim Accessory_Unit As String = GetQuestionCurrentBackEndValue(unitWindow, _
+        Dim Accessory_Unit As String = CommonConstants.GetQuestionCurrentBackEndValue(unitWindow, _
                                                                        "Unit", _
                                                                        "Model", _
                                                                        True)
@@ -66,27 +66,27 @@ Partial Public Class BillOfMaterials_Wrapping
         Dim SeriesName As String = common.Windows(0).SeriesName.ToString
 
 
-        Dim insPlat As String = GetQuestionCurrentBackEndValue(common.Windows(0).ParentWrapping, _
+        Dim insPlat As String = CommonConstants.GetQuestionCurrentBackEndValue(common.Windows(0).ParentWrapping, _
                                                                           "Casing-Jambs-Trim", _
                                                                           "Insulated Platform", _
                                                                           IsRP)
-        Dim replacementPrep As String = GetQuestionCurrentBackEndValue(common.Windows(0).ParentWrapping, _
+        Dim replacementPrep As String = CommonConstants.GetQuestionCurrentBackEndValue(common.Windows(0).ParentWrapping, _
                                                                          "Casing-Jambs-Trim", _
                                                                          "Replacement Prep", _
                                                                          IsRP)
-        Dim cableSupport As String = GetQuestionCurrentBackEndValue(common.Windows(0).ParentWrapping, _
+        Dim cableSupport As String = CommonConstants.GetQuestionCurrentBackEndValue(common.Windows(0).ParentWrapping, _
                                                                       "Casing-Jambs-Trim", _
                                                                       "Cable Support", _
                                                                       IsRP)
-        Dim supportBrackets As String = GetQuestionCurrentBackEndValue(common.Windows(0).ParentWrapping, _
+        Dim supportBrackets As String = CommonConstants.GetQuestionCurrentBackEndValue(common.Windows(0).ParentWrapping, _
                                                                        "Casing-Jambs-Trim", _
                                                                        "Support Brackets", _
                                                                        IsRP)
-        Dim headSeatBoard As String = GetQuestionCurrentBackEndValue(common.Windows(0).ParentWrapping, _
+        Dim headSeatBoard As String = CommonConstants.GetQuestionCurrentBackEndValue(common.Windows(0).ParentWrapping, _
                                                                           "Casing-Jambs-Trim", _
                                                                           "Head and Seat Board", _
                                                                           IsRP)
-        Dim wrapppingCasingExt As String = GetQuestionCurrentBackEndValue(common.Windows(0).ParentWrapping, _
+        Dim wrapppingCasingExt As String = CommonConstants.GetQuestionCurrentBackEndValue(common.Windows(0).ParentWrapping, _
                                                                           "Casing-Jambs-Trim", _
                                                                           "Exterior Casing/Accessories", _
                                                                           IsRP)
@@ -222,7 +222,7 @@ Partial Public Class BillOfMaterials_Wrapping
                 AddNewPartInstruction(extensionJambsSidesPart, extensionJambs, "Cut Length", jambExtensionCutLength)
                 AddNewPartInstruction(extensionJambsSidesPart, extensionJambs, "Part Length", jambExtensionCutLength)
                 AddNewPartInstruction(extensionJambsSidesPart, extensionJambs, "Quantity", 2)
-                Dim CurrentJambDepth As String = GetQuestionCurrentBackEndValue(common.Windows(0).ParentWrapping, _
+                Dim CurrentJambDepth As String = CommonConstants.GetQuestionCurrentBackEndValue(common.Windows(0).ParentWrapping, _
                                                                                     "Casing-Jambs-Trim", _
                                                                                     "Jamb Depth", IsRP)
                 Dim CurrentJambDepthNumber As Single = CommonConstants.Frac2Num(CurrentJambDepth)

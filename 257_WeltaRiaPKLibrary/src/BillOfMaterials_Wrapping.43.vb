@@ -479,7 +479,7 @@ Partial Public Class BillOfMaterials_Wrapping
                     End If
                     dJambExtensionWidthFace = SharedLibrary.MathHelpers.Round(dJambExtensionWidthFace, 0.0625, GeneralMath.RoundDirection.Nearest)
 
-                    sJambWidthFraction = Num2Frac(SharedLibrary.MathHelpers.Round(dJambExtensionWidthFace, 0.0625, GeneralMath.RoundDirection.Nearest))
+                    sJambWidthFraction = CommonConstants.Num2Frac(SharedLibrary.MathHelpers.Round(dJambExtensionWidthFace, 0.0625, GeneralMath.RoundDirection.Nearest))
                     sJambWidthFraction = sJambWidthFraction + Chr(34)
 
                     If common.WrappingQuestionGroups("Overall Dimensions") IsNot Nothing Then

@@ -15,8 +15,8 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         ESubMullGroup = MullHelpers.GetSMGFromWindow(Common.Windows(0))
         ' These answers are read once from the first unit and applied to every unit in the loop
         ' below. A different answer on a later unit is not seen.
-        Dim ExteriorCoatingAns = GetQuestionCurrentBackEndValue(Common.Windows(0), "Species-Finish-Color", "Exterior Coating", True, "")
-        Dim InteriorFinishAns = GetQuestionCurrentBackEndValue(Common.Windows(0), "Species-Finish-Color", "Interior Finish", True, "")
+        Dim ExteriorCoatingAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0), "Species-Finish-Color", "Exterior Coating", True, "")
+        Dim InteriorFinishAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0), "Species-Finish-Color", "Interior Finish", True, "")
 
         Dim strSeriesType = Common.Windows(0).SeriesName.ToString
 
@@ -27,15 +27,15 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         Dim bIsCasementBay = CC_IsCasementBay(Common.Windows(0))
         Dim bIsDoubleHungBay = CC_IsDoubleHungBay(Common.Windows(0))
 
-        Dim CasingJambsTrim_DisplayUnit = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Display Unit", True, "")
-        Dim UnitModel = GetQuestionCurrentBackEndValue(Common.Windows(0), "Unit", "Model", False, "")
+        Dim CasingJambsTrim_DisplayUnit = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Display Unit", True, "")
+        Dim UnitModel = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0), "Unit", "Model", False, "")
 
         Dim bIsUserOnDevServer = CC_IsUserOnDevServer(Common.Windows(0))
         Dim IsSlidingDoor = CC_IsFSCSlidingDoor(Common.Windows(0))
         Dim IsSlidingDoorTransomCombination = CC_IsFSCSlidingDoorTransom(Common.Windows(0))
 
         Dim bIsFrameExpander_ExteriorNoCasing As Boolean = False
-        Dim InstallationPrepAns = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Installation Prep", True, "")
+        Dim InstallationPrepAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Installation Prep", True, "")
         Dim UnitProductTreeName As String
         Dim UnitProductName As String
         Dim bIsExternalVendorUnit As Boolean
@@ -156,12 +156,12 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
             bIsWindquest = CC_IsWindquest(Common.Windows(iWindow))
             bIsExteriorDoor = CC_IsExteriorDoor(Common.Windows(iWindow))
             bIsSlidingDoor = CC_IsSlidingDoor(Common.Windows(iWindow))
-            GrilleAppQAns = GetGrilleAppBackEndValue(Common.Windows(iWindow).Grilleapp)
+            GrilleAppQAns = CommonConstants.GetGrilleAppBackEndValue(Common.Windows(iWindow).Grilleapp)
             bIsScreenCoatedInManawa = CC_IsScreenCoatedInManawa(Common.Windows(iWindow))
-            UnitTypeAns = GetQuestionCurrentBackEndValue(Common.Windows(iWindow), "Unit", "Unit Type", True, "")
-            ReplacementItemAns = GetQuestionCurrentBackEndValue(Common.Windows(iWindow), "Unit", "Replacement Item", True, "")
-            GlassThicknessAns = GetQuestionCurrentBackEndValue(Common.Windows(iWindow), "Glass", "Glass Thickness", True, "")
-            HingingAns = GetQuestionCurrentBackEndValue(Common.Windows(iWindow), "Unit", "Hinging", True, "")
+            UnitTypeAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(iWindow), "Unit", "Unit Type", True, "")
+            ReplacementItemAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(iWindow), "Unit", "Replacement Item", True, "")
+            GlassThicknessAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(iWindow), "Glass", "Glass Thickness", True, "")
+            HingingAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(iWindow), "Unit", "Hinging", True, "")
             bIsLatitude = CC_IsLatitude(Common.Windows(iWindow))
             UnitProductionLine = GetProductionLine_Units_Vinyl(Common.Windows(iWindow))
             bIsOversizedUnit = CheckIfOversizedVinylUnit(Common.Windows(iWindow))
@@ -339,7 +339,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                     bHasGlassType = True
                     For Each w1 In Common.Windows(iWindow).SubUnits
                         If w1.SubUnitName.Contains("Glass") Then
-                            GlassTypeAns = GetQuestionCurrentBackEndValue(w1, "Glass", "Glass Type", True, "")
+                            GlassTypeAns = CommonConstants.GetQuestionCurrentBackEndValue(w1, "Glass", "Glass Type", True, "")
                             If CC_IsFenTechUnit(Common.Windows(iWindow)) Then
                                 bHasGlassType = False
                             ElseIf GlassTypeAns = "" Then
@@ -721,26 +721,26 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         Next
 
         'Get Current Back-End Answers
-        Dim Species_Color_ExtensionJambAns = GetQuestionCurrentBackEndValue(Common.Windows(0), "Species-Finish-Color", "Extension Jamb Finish", True, "")
-        Dim Species_Color_ExtensionJambHeadSeatBoardAns = GetQuestionCurrentBackEndValue(Common.Windows(0), "Species-Finish-Color", "Extension Jamb & Head and/or Seat Board Finish", True, "")
+        Dim Species_Color_ExtensionJambAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0), "Species-Finish-Color", "Extension Jamb Finish", True, "")
+        Dim Species_Color_ExtensionJambHeadSeatBoardAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0), "Species-Finish-Color", "Extension Jamb & Head and/or Seat Board Finish", True, "")
 
-        Dim JambDepthAns = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Jamb Depth", True, "")
-        Dim JambBaseAns = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Jamb Base", False, "")
-        Dim PrepForInstallationAns = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Prep for Installation", True, "")
+        Dim JambDepthAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Jamb Depth", True, "")
+        Dim JambBaseAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Jamb Base", False, "")
+        Dim PrepForInstallationAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Prep for Installation", True, "")
 
-        Dim ReplacementPrepAns = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Replacement Prep", True, "")
+        Dim ReplacementPrepAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Replacement Prep", True, "")
 
-        Dim ExteriorCasingAccessoriesAns = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Exterior Casing/Accessories", True, "")
-        Dim ApplyExteriorCasingAccessoriesAns = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Apply Exterior Casing/Accessories", True, "")
+        Dim ExteriorCasingAccessoriesAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Exterior Casing/Accessories", True, "")
+        Dim ApplyExteriorCasingAccessoriesAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Apply Exterior Casing/Accessories", True, "")
 
-        Dim InteriorCasingAccessoriesAns = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Interior Casing/Accessories", True, "")
-        Dim ApplyInteriorCasingAccessoriesAns = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Apply Interior Casing/Accessories", True, "")
+        Dim InteriorCasingAccessoriesAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Interior Casing/Accessories", True, "")
+        Dim ApplyInteriorCasingAccessoriesAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Apply Interior Casing/Accessories", True, "")
 
-        Dim HorzMullConnectionAns = GetQuestionCurrentBackEndValue(Common.Windows(0), "Horzizontal Mull", "Connection", True, "")
-        Dim VertMullConnectionAns = GetQuestionCurrentBackEndValue(Common.Windows(0), "Vertical Mull", "Connection", True, "")
+        Dim HorzMullConnectionAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0), "Horzizontal Mull", "Connection", True, "")
+        Dim VertMullConnectionAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0), "Vertical Mull", "Connection", True, "")
 
-        Dim HorzMullTypeAns = GetQuestionCurrentBackEndValue(Common.Windows(0), "Horzizontal Mull", "Type", True, "")
-        Dim VertMullTypeAns = GetQuestionCurrentBackEndValue(Common.Windows(0), "Vertical Mull", "Type", True, "")
+        Dim HorzMullTypeAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0), "Horzizontal Mull", "Type", True, "")
+        Dim VertMullTypeAns = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0), "Vertical Mull", "Type", True, "")
 
         'Determine if a frame expander is ordered without exterior casing
         If InstallationPrepAns.Contains("Frame Expander") Then

@@ -125,18 +125,18 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         End If
 
         'extract JambsApplied from first window
-        strApplyExteriorCasing = GetQuestionCurrentBackEndValue(oWindowList.Item(0).ParentWrapping, "Casing-Jambs-Trim", "Apply Exterior Casing/Accessories")
+        strApplyExteriorCasing = CommonConstants.GetQuestionCurrentBackEndValue(oWindowList.Item(0).ParentWrapping, "Casing-Jambs-Trim", "Apply Exterior Casing/Accessories")
         ' The casing and jamb answers come from the first window's wrapping only and are taken to
         ' hold for every unit in the list.
-        oReelJambsApplied = GetQuestionCurrentBackEndValue(oWindowList.Item(0).ParentWrapping, "Casing-Jambs-Trim", "Jambs Applied")
-        strApplyInteriorCasing = GetQuestionCurrentBackEndValue(oWindowList.Item(0).ParentWrapping, "Casing-Jambs-Trim", "Apply Interior Casing")
+        oReelJambsApplied = CommonConstants.GetQuestionCurrentBackEndValue(oWindowList.Item(0).ParentWrapping, "Casing-Jambs-Trim", "Jambs Applied")
+        strApplyInteriorCasing = CommonConstants.GetQuestionCurrentBackEndValue(oWindowList.Item(0).ParentWrapping, "Casing-Jambs-Trim", "Apply Interior Casing")
         strWrappingAssemblyName = CustomString("ReturnProductTreeName", Nothing, oWindowList.Item(0))
         bIsCompCasnKit = CC_IsComponentPartsPDLKit(oWindowList.Item(0))
-        strUnitType = GetQuestionCurrentBackEndValue(oWindowList.Item(0), "Unit", "Unit Type")
+        strUnitType = CommonConstants.GetQuestionCurrentBackEndValue(oWindowList.Item(0), "Unit", "Unit Type")
         ' Order matters: field service swaps in the replacement item, and stand-alone glass then
         ' overrides either value with "Glass Only".
         If CC_IsFieldService(oWindowList.Item(0)) = True Then
-            strUnitType = GetQuestionCurrentBackEndValue(oWindowList.Item(0), "Unit", "Replacement Item")
+            strUnitType = CommonConstants.GetQuestionCurrentBackEndValue(oWindowList.Item(0), "Unit", "Replacement Item")
         End If
         If CC_IsStandAloneComponentPartsGlass(oWindowList.Item(0)) = True Then
             strUnitType = "Glass Only"
@@ -204,12 +204,12 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 
                     bIsExteriorDoor = CC_IsExteriorDoor(oAWindow)
                     bIsSwingingDoorTransom = CC_IsSwingingDoorTransom(oAWindow)
-                    strFrameType = GetQuestionCurrentBackEndValue(oAWindow, "Unit", "Frame Type")
-                    strFaceMount = GetQuestionCurrentBackEndValue(oAWindow, "Unit", "Operation")
-                    strExteriorDoorSideliteOperation = GetQuestionCurrentBackEndValue(oAWindow, "Unit", "Sidelite Operation")
+                    strFrameType = CommonConstants.GetQuestionCurrentBackEndValue(oAWindow, "Unit", "Frame Type")
+                    strFaceMount = CommonConstants.GetQuestionCurrentBackEndValue(oAWindow, "Unit", "Operation")
+                    strExteriorDoorSideliteOperation = CommonConstants.GetQuestionCurrentBackEndValue(oAWindow, "Unit", "Sidelite Operation")
 
                     'get flush interior value from window properties, then redirect to the appropriate frame
-                    strExteriorDoorFlushInteriorProduct = GetQuestionCurrentBackEndValue(oAWindow.ParentWrapping, "Casing-Jambs-Trim", "Flush Interior Look")
+                    strExteriorDoorFlushInteriorProduct = CommonConstants.GetQuestionCurrentBackEndValue(oAWindow.ParentWrapping, "Casing-Jambs-Trim", "Flush Interior Look")
                     ' Reset for each unit. It is true only for inswing VistaLuxe doors that are
                     ' not direct set, and for swinging door transoms.
                     bProductLineisVistaLuxeandIsFlushInterior = False
@@ -312,12 +312,12 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                     bIsRadius = (CC_IsRadiusHead(oWindowList(iIndex)))
 
                     strProduct = CustomString("ReturnWindowProductName", Nothing, oWindowList(iIndex))
-                    strModelNo = GetQuestionCurrentBackEndValue(oWindowList(iIndex), "Unit", "Model")
+                    strModelNo = CommonConstants.GetQuestionCurrentBackEndValue(oWindowList(iIndex), "Unit", "Model")
                     bIsVistaLuxeSeries = (oWindowList(iIndex).SeriesName.ToString = "VistaLuxe Collection")
                     bIsSlidingWindow = (strProduct = "Single Sliding Window" Or strProduct = "Double Sliding Window" Or strProduct = "Triple Sliding Window" Or strProduct = "Quad Sliding Window")
                     bIsVistaLuxeSliders = (bIsVistaLuxeSeries And bIsSlidingWindow)
                     bIsOtherShape = CC_IsOtherShape(oWindowList(iIndex))
-                    strBlindStopYesNo = GetQuestionCurrentBackEndValue(oWindowList(iIndex), "Unit", "Radius Blind Stop/Casing")
+                    strBlindStopYesNo = CommonConstants.GetQuestionCurrentBackEndValue(oWindowList(iIndex), "Unit", "Radius Blind Stop/Casing")
                     bBlindStopYesNo = False
                     If strBlindStopYesNo = "Yes" Then
                         bBlindStopYesNo = True
@@ -447,7 +447,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                     ' unit go to the transom line instead.
                     If oWrappingAssembly.Name = "Extension Jambs" And iSwingingTransomMaxCount > 0 Then
                         For Each oAWindow In oWindowList
-                            strOperation = GetQuestionCurrentBackEndValue(oAWindow, "Unit", "Operation")
+                            strOperation = CommonConstants.GetQuestionCurrentBackEndValue(oAWindow, "Unit", "Operation")
                             If strOperation = "Inswing" Then
                                 ProductionLine = "Swing Door Transom Assembly"
                                 Exit For
@@ -535,7 +535,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                 ProductionLine = "Loose Glass Only"
 
                 ' With glazing bead included, the name becomes "Loose Glass Only w/Glazing Bead".
-                strGlazingBead = GetQuestionCurrentBackEndValue(Common.Windows.Item(0), "Glass", "Glazing Bead")
+                strGlazingBead = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows.Item(0), "Glass", "Glazing Bead")
                 If strGlazingBead = "Included" Then
                     ProductionLine = ProductionLine & " w/Glazing Bead"
                 End If

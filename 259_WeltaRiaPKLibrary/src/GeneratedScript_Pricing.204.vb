@@ -243,7 +243,7 @@ Partial Public Class GeneratedScript_Pricing
 			' for this unit instead of accumulating. That is why the history operator is "=".
 			If (bDoAction) Then
 				'    Action:  Dimensional Price
-				sngValueBeforeRounding = DimensionalLookup(oCont.ContainingUnit, Nothing, PKLibrary.DimensionSets.Single_DimSets, False, WeltaRia.Data.RoundFirst.None, "WindquestRadiusTransom-Impact", 0)
+				sngValueBeforeRounding = DimensionalLookup(oCont.ContainingUnit, Nothing, DimensionSets.Single_DimSets, False, WeltaRia.Data.RoundFirst.None, "WindquestRadiusTransom-Impact", 0)
 				curValue = sngValueBeforeRounding
 				oCont.SetPriceModValue("Insulated Glass Deduct", curValue)
 				AddPricingHistory("Insulated Glass Deduct", curValue, iWin, -1, -1, -1, "=", 87599, sngValueBeforeRounding, False)
@@ -523,7 +523,7 @@ Partial Public Class GeneratedScript_Pricing
 			' place only makes the deduct and the base addition price from different tables.
 			If (bDoAction) Then
 				'    Action:  Dimensional Price
-				sngValueBeforeRounding = DimensionalLookup(oCont.ContainingUnit, Nothing, PKLibrary.DimensionSets.Single_DimSets, False, WeltaRia.Data.RoundFirst.None, "WindquestRadiusTransom-Impact", 0)
+				sngValueBeforeRounding = DimensionalLookup(oCont.ContainingUnit, Nothing, DimensionSets.Single_DimSets, False, WeltaRia.Data.RoundFirst.None, "WindquestRadiusTransom-Impact", 0)
 				curValue = sngValueBeforeRounding
 				' Adds onto whatever Base Price already holds, unlike the deduct above. The
 				' total therefore depends on this running after any rule that sets Base Price

@@ -15,11 +15,11 @@ Partial Public Class GeneratedScript_Pricing
         Dim rFinalVal As Single
         Dim rPreconvValue As Single
         Dim pc As PriceModContainer
-        Dim fWinInfo As NonCS_Pricing.WindowInfo_PB7
-        Dim fWindowSetInfo As NonCS_Pricing.WindowSetInfo_PB7 = Nothing
+        Dim fWinInfo As WindowInfo_PB7
+        Dim fWindowSetInfo As WindowSetInfo_PB7 = Nothing
         Dim w As Integer
         Dim ws As Integer
-        Dim fGaInfo As NonCS_Pricing.GrilleAppInfo_PB7
+        Dim fGaInfo As GrilleAppInfo_PB7
         Dim strAnswer As String
         Dim strUOM As String
         Dim strLookup As String

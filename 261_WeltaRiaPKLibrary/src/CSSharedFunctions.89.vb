@@ -174,7 +174,7 @@ Partial Public Class CSSharedFunctions
         If oCompSegsLst.Exists(AddressOf IsSillSegment) Then
             If oCompSegsLst.Count > 1 Then
                 oCompSegInit = oCompSegsLst(0)
-                While oCompSegInit.Orientation <> CompSegment.OrientationEnum.Sill
+                While oCompSegInit.Orientation <> Orientation.Sill
                     oCompSegInit = oCompSegsLst(oCompSegsLst.Count - 1)
                     oCompSegsLst.Remove(oCompSegInit)
                     oCompSegsLst.Insert(0, oCompSegInit)
@@ -194,7 +194,7 @@ Partial Public Class CSSharedFunctions
         Return oCompSegsLst.ToArray
     End Function
     Private Shared Function IsSillSegment(ByVal match As CompSegment) As Boolean
-        Return (match.Orientation = CompSegment.OrientationEnum.Sill)
+        Return (match.Orientation = Orientation.Sill)
     End Function
     ''' <summary>
     ''' The parameters are Object, so the Instructions call is late bound. An empty value adds

@@ -181,7 +181,7 @@ Partial Public Class CSSharedFunctions
         If minLength < 0 Then minLength = 0
 
         Try
-            Dim sbQuery As New Text.StringBuilder
+            Dim sbQuery As New System.Text.StringBuilder
             sbQuery.Append(" SELECT Code, Length, Purchase, MilenixInventoryMethod")
             sbQuery.Append(" FROM Milenix_ItemMasters WHERE")
             If oLibrary.DataAccess.DataAccessSQLConnectionType = WeltaRia.Data.SQLConnectionType.SQLite Then
@@ -236,7 +236,7 @@ Partial Public Class CSSharedFunctions
                 Next
             End If
 
-            Dim sbQuery As New Text.StringBuilder
+            Dim sbQuery As New System.Text.StringBuilder
             sbQuery.Append(" SELECT ID, Code, Description, MultiLevelBOM")
             sbQuery.Append(" FROM Milenix_ItemMasters IM")
             ' With branch codes, an item must have a location in one of those branches. An item

@@ -18,7 +18,7 @@ Partial Public Class CSSharedFunctions
         Dim dtAttributeCodes As DataTable
         Dim strAttributeCodes As String
         Try
-            Dim strSQL As Text.StringBuilder = New Text.StringBuilder
+            Dim strSQL As System.Text.StringBuilder = New System.Text.StringBuilder
             strSQL.Append(" SELECT ID, Code, Length, Purchase, MilenixInventoryMethod, UOM, Planner, Field1, SpecialOrder, MultiLevelBOM")
             strSQL.Append(" FROM Milenix_ItemMasters IM")
             strSQL.Append(" JOIN Milenix_ItemGroups IG")
@@ -76,7 +76,7 @@ Partial Public Class CSSharedFunctions
                 dtAttributeCodes_with_UnitOfMeasures.Rows(idx)("UnitOfMeasure") = BOM_Convert_UOM_To_UnitOfMeasure(dtAttributeCodes_with_UnitOfMeasures.Rows(idx)("UOM"))
 
                 ' One extra query runs per item row, so n matching items cost n + 1 round trips.
-                strSQL = New Text.StringBuilder
+                strSQL = New System.Text.StringBuilder
                 strSQL.Append(" SELECT SIM.Code")
                 strSQL.Append(" FROM Milenix_ItemMasters SIM")
                 strSQL.Append(" JOIN Milenix_AssociatedItemMasters AIM")
@@ -151,7 +151,7 @@ Partial Public Class CSSharedFunctions
         Dim strAttributeCodes As String
         Dim dtAttributeCodes As DataTable
         Try
-            Dim strSQL As Text.StringBuilder = New Text.StringBuilder
+            Dim strSQL As System.Text.StringBuilder = New System.Text.StringBuilder
             ' Sequence is selected only to sort the rows and is left out of the returned columns.
             strSQL.Append(" SELECT Name, Value, InstructionType, Suppress, Expression, Sequence FROM Milenix_PurchaseDescriptions")
             strSQL.Append(" WHERE ParentBranchName = '" & Replace(parentBranch, "'", "''") & "'" _
@@ -179,7 +179,7 @@ Partial Public Class CSSharedFunctions
         Dim dtAttributeCodes As DataTable
 
         Try
-            Dim strSQL As Text.StringBuilder = New Text.StringBuilder
+            Dim strSQL As System.Text.StringBuilder = New System.Text.StringBuilder
             strSQL.Append(" SELECT ID FROM Milenix_Workstations")
             ' This is an exact name match, and zero or several rows may come back.
             strSQL.Append(String.Format(" WHERE Name = '{0}'", Replace(WorkstationName, "'", "''")))
@@ -217,7 +217,7 @@ Partial Public Class CSSharedFunctions
         Dim dtAttributeCodes As DataTable
 
         Try
-            Dim strSQL As Text.StringBuilder = New Text.StringBuilder
+            Dim strSQL As System.Text.StringBuilder = New System.Text.StringBuilder
             If oLibrary.DataAccess.DataAccessSQLConnectionType = 1 Then
                 ' Nulls become '' or 0 in SQL, so the in-memory filters and the Name sort see
                 ' values. A null LocationType passes the "< 2" test as 0.
@@ -278,7 +278,7 @@ Partial Public Class CSSharedFunctions
         Dim dtAttributeCodes As DataTable
 
         Try
-            Dim strSQL As Text.StringBuilder = New Text.StringBuilder
+            Dim strSQL As System.Text.StringBuilder = New System.Text.StringBuilder
             strSQL.Append(" SELECT W.ID, W.Name, D.BranchID, B.BranchCode, B.ParentBranchID, B.LocationType, MS.SequenceNumber")
             strSQL.Append(" FROM Milenix_Workstations W")
             strSQL.Append(" JOIN Milenix_Departments D")
@@ -344,7 +344,7 @@ Partial Public Class CSSharedFunctions
                 Next
             End If
 
-            Dim strSQL As Text.StringBuilder = New Text.StringBuilder
+            Dim strSQL As System.Text.StringBuilder = New System.Text.StringBuilder
             strSQL.Append(" SELECT B.BranchID, B.BranchCode, B.Name, B.LocationType, B.IsActive, B.ParentBranchID, B.IntegrationID")
             strSQL.Append(" FROM Milenix_Branches B")
             strSQL.Append(" JOIN Milenix_ParentBranches PB")
@@ -384,7 +384,7 @@ Partial Public Class CSSharedFunctions
         Dim dtAttributeCodes As DataTable
 
         Try
-            Dim strSQL As Text.StringBuilder = New Text.StringBuilder
+            Dim strSQL As System.Text.StringBuilder = New System.Text.StringBuilder
             strSQL.Append(" SELECT BranchID, BranchCode, Name, LocationType, IsActive, ParentBranchID, IntegrationID FROM Milenix_Branches")
             strSQL.Append(String.Format(" WHERE BranchCode = '{0}'", Replace(strBranchCode, "'", "''")))
 
@@ -424,7 +424,7 @@ Partial Public Class CSSharedFunctions
                 Next
             End If
 
-            Dim strSQL As Text.StringBuilder = New Text.StringBuilder
+            Dim strSQL As System.Text.StringBuilder = New System.Text.StringBuilder
             strSQL.Append(" SELECT BranchID, BranchCode, Name, IsActive, IntegrationID FROM Milenix_ParentBranches")
 
             If strParentBranchIDs <> "" Then
@@ -458,7 +458,7 @@ Partial Public Class CSSharedFunctions
         Dim dtAttributeCodes As DataTable
 
         Try
-            Dim strSQL As Text.StringBuilder = New Text.StringBuilder
+            Dim strSQL As System.Text.StringBuilder = New System.Text.StringBuilder
             strSQL.Append(" SELECT BranchID, BranchCode, Name, IsActive, IntegrationID FROM Milenix_ParentBranches")
             ' The name is matched with LIKE, so wildcards in it are honoured. Only single quotes
             ' are doubled.
@@ -532,7 +532,7 @@ Partial Public Class CSSharedFunctions
             If strSearchFor = "" Then strSearchFor = "''"
 
             'Now, do the search...
-            Dim strSQLbldr As New Text.StringBuilder
+            Dim strSQLbldr As New System.Text.StringBuilder
             strSQLbldr.Append(" SELECT BSL.Name, BSL.Code, BSL.IsDeleted, B.BranchID, B.IntegrationID, B.ParentBranchID, PB.Name AS [ParentBranchName], PB.BranchCode AS [ParentBranchCode]")
             strSQLbldr.Append(" FROM Milenix_BranchSubLocations BSL")
             strSQLbldr.Append(" JOIN Milenix_Branches B")
@@ -577,7 +577,7 @@ Partial Public Class CSSharedFunctions
         Dim dtAttributeCodes As DataTable
 
         Try
-            Dim strSQLbldr As New Text.StringBuilder
+            Dim strSQLbldr As New System.Text.StringBuilder
             strSQLbldr.Append(" SELECT B.BranchID, B.Name, B.BranchCode, B.LocationType, IL.DefaultLocation, B.ParentBranchID, PB.Name AS [ParentBranchName], PB.BranchCode AS [ParentBranchCode]")
             strSQLbldr.Append(" FROM Milenix_Branches B")
             strSQLbldr.Append(" JOIN Milenix_ParentBranches PB")
@@ -631,7 +631,7 @@ Partial Public Class CSSharedFunctions
         Dim dtAttributeCodes As DataTable
 
         Try
-            Dim strSQLbldr As New Text.StringBuilder
+            Dim strSQLbldr As New System.Text.StringBuilder
             strSQLbldr.Append(" SELECT")
 
             ' TOP 1 must sit between SELECT and the column list for SQL Server, while SQLite takes

@@ -5,8 +5,8 @@ Imports ZALDETIA.Interface.General.Windows
 Imports ZALDETIA.Interface.Windows.QuestionsNew
 Imports ZALDETIA.Windows
 Imports ZALDETIA.SharedLibrary
-Imports ZALDETIA.SharedLibrary.DPPopulationUtilities
-Imports ZALDETIA.SharedLibrary.QnAHelpers
+Imports SharedLibrary.DPPopulationUtilities
+Imports SharedLibrary.QnAHelpers
 Imports ZALDETIA.DataAccess
 
 Partial Public Class GrilleRatingScript
@@ -31,7 +31,7 @@ Partial Public Class GrilleRatingScript
 
         If Not sourceWindow Is Nothing AndAlso Not PrevQuestion Is Nothing Then
             Dim objDataAccess As PKDataAccess = New PKDataAccess(sourceWindow.LibraryObject)
-            Dim sSQL As New Text.StringBuilder()
+            Dim sSQL As New System.Text.StringBuilder()
             Dim answersAvailable As AnswerList = New AnswerList()
             ' -1 means the value was not asked for. The query still tests these columns with
             ' ">= -1", so a value left at -1 excludes no rule rated -1 or higher. Below, only

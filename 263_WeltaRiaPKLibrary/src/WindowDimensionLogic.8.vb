@@ -1,9 +1,9 @@
 Imports System.Math
 Imports TormeVex
-Imports TormeVex.SharedLibrary.MathHelpers
+Imports SharedLibrary.MathHelpers
 Imports WeltaRia.PKLibrary.StileAndRailPanels
 Imports TormeVex.SharedLibrary
-Imports TormeVex.SharedLibrary.GenericQuestions
+Imports SharedLibrary.GenericQuestions
 Imports SharedLibrary = TormeVex.SharedLibrary
 
 Partial Public Class WindowDimensionLogic

@@ -22,8 +22,8 @@ Partial Public Class CalcLimitations
             If Not oSmallestSMG Is Nothing Then
                 If Not oSmallestSMG.WIDs Is Nothing AndAlso Not oSmallestSMG.Mulls Is Nothing Then
                     'Start by gettting the Casing Jambs & Trim Question Options
-                    Dim sAllMulledUnitsCA As String = GetQuestionCurrentBackEndValue(oCommon.Windows.Item(0).ParentWrapping, "Casing-Jambs-Trim", "Jambs Applied", True, "")
-                    Dim sAllMulledUnits As String = GetQuestionCurrentBackEndValue(oCommon.Windows.Item(0).ParentWrapping, "Casing-Jambs-Trim", "Jamb All Units Individually to Full Jamb Depth", True, "")
+                    Dim sAllMulledUnitsCA As String = CommonConstants.GetQuestionCurrentBackEndValue(oCommon.Windows.Item(0).ParentWrapping, "Casing-Jambs-Trim", "Jambs Applied", True, "")
+                    Dim sAllMulledUnits As String = CommonConstants.GetQuestionCurrentBackEndValue(oCommon.Windows.Item(0).ParentWrapping, "Casing-Jambs-Trim", "Jamb All Units Individually to Full Jamb Depth", True, "")
                     ' Only these three answers lead on. Any other value, including the "" default,
                     ' returns False.
                     If sAllMulledUnitsCA = "No" Or sAllMulledUnitsCA = "Component Back-Order" Or sAllMulledUnitsCA = "Mixed (Apply Where Possible)" Then
@@ -150,8 +150,8 @@ Partial Public Class CalcLimitations
                                                 Dim oWL_FullJambs As New WindowList
                                                 Dim oWL_BasicJambs As New WindowList
                                                 For Each oW As AWindow In oXJBWL
-                                                    Dim Operation = GetQuestionCurrentBackEndValue(oW, "Unit", "Operation", True, "")
-                                                    Dim FrameType = GetQuestionCurrentBackEndValue(oW, "Unit", "Frame Type", True, "")
+                                                    Dim Operation = CommonConstants.GetQuestionCurrentBackEndValue(oW, "Unit", "Operation", True, "")
+                                                    Dim FrameType = CommonConstants.GetQuestionCurrentBackEndValue(oW, "Unit", "Frame Type", True, "")
                                                     ' VB gives And a higher priority than Or, so this
                                                     ' reads as Inswing and (exterior door, or swinging
                                                     ' door transom with a Sash Set frame). Every call is

@@ -776,10 +776,10 @@ Partial Public Class CalcLimitations
 
                         ' Maximums and unit sizes are all rounded to 1/64 steps (0.015625 = 1/64)
                         ' before they are compared, so they meet on the same grid.
-                        MaxBSWidth = TormeVex.SharedLibrary.MathHelpers.Round(MaxBSWidth, 0.015625)
-                        MaxBSHeight = TormeVex.SharedLibrary.MathHelpers.Round(MaxBSHeight, 0.015625)
-                        WindowWidth = TormeVex.SharedLibrary.MathHelpers.Round(common.Windows(i).Width, 0.015625)
-                        WindowHeight = TormeVex.SharedLibrary.MathHelpers.Round(common.Windows(i).Height, 0.015625)
+                        MaxBSWidth = SharedLibrary.MathHelpers.Round(MaxBSWidth, 0.015625)
+                        MaxBSHeight = SharedLibrary.MathHelpers.Round(MaxBSHeight, 0.015625)
+                        WindowWidth = SharedLibrary.MathHelpers.Round(common.Windows(i).Width, 0.015625)
+                        WindowHeight = SharedLibrary.MathHelpers.Round(common.Windows(i).Height, 0.015625)
                         ' A maximum of zero means no limit for that dimension, so its comparison
                         ' never flags.
                         If Not FlipDims Then
@@ -892,8 +892,8 @@ Partial Public Class CalcLimitations
                             Dim w As Single = ResultSize.width
                             Dim h As Single = ResultSize.Height
                             If IsWidthExceeded Or IsHeightExceeded Then
-                                Dim strMaxWidth As String = TormeVex.CommonConstants.Num2Frac(w)
-                                Dim strMaxHeight As String = TormeVex.CommonConstants.Num2Frac(h)
+                                Dim strMaxWidth As String = CommonConstants.Num2Frac(w)
+                                Dim strMaxHeight As String = CommonConstants.Num2Frac(h)
 
                                 ' Only one box size limitation is added per call, however many
                                 ' windows are over. Its sizes are the maximums of the first window
@@ -921,7 +921,7 @@ Partial Public Class CalcLimitations
                         ' This message has no once-only guard, so it is added again for each
                         ' window that reaches here with the flag set.
                         If bGlassHeightOver Then
-                            Dim strGH As String = TormeVex.CommonConstants.Num2Frac(MaxGlassHeight)
+                            Dim strGH As String = CommonConstants.Num2Frac(MaxGlassHeight)
                             AddWindowLimitation_Hard("Unit is over maximum glass height for certified unit : " & strGH & """ " & _
                                                     " glass height.  Select Not-Rated to order units larger than certified units but still manufactured the same way.", common)
                         End If

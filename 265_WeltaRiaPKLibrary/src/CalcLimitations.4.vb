@@ -370,7 +370,7 @@ Partial Public Class CalcLimitations
                 If ((sngJambDepth - sngJambExtension) < 2) And strJambScreenType = "Pleated Retractable Sliding Screen" And strScreenMountingLoc.Contains("Extension Jamb") Then ' case 3989 pleated screen (brio) can only be mounted if jamb depth is 2" or higher than the extension jamb.
                     bIsScreenHardwareLimit = True
                     Dim strFrac As String
-                    strFrac = Num2Frac(sngJambExtension + 2)
+                    strFrac = CommonConstants.Num2Frac(sngJambExtension + 2)
                     strLimitationDetails = "Extension Jamb Mounted Screen is only available with " & strFrac & """ or greater jamb depth."
                     Exit For
                 End If
@@ -728,7 +728,7 @@ Partial Public Class CalcLimitations
                                 ' and against a 3 inch gap the note reports an overlap of 9/16.
                                 If sngOverlap > sngDifference Then
                                     bIsScreenHardwareLimit = True
-                                    strTempString = Num2Frac(MathHelpers.Round(sngOverlap - sngDifference, 1 / 64))
+                                    strTempString = CommonConstants.Num2Frac(MathHelpers.Round(sngOverlap - sngDifference, 1 / 64))
                                     strLimitationDetails = "The screen when open will overlap the Daylight Opening by " & strTempString & """."
                                 End If
                             End If

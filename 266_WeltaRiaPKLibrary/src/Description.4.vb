@@ -68,7 +68,7 @@ Partial Public Class Description
 
                         ' 0.015625 is 1/64, so sizes land on a 1/64-inch step before Num2Frac
                         ' turns them into fraction text.
-                        Dim fracValue As String = Num2Frac(MathHelpers.Round(DimensionValue, 0.015625))
+                        Dim fracValue As String = CommonConstants.Num2Frac(MathHelpers.Round(DimensionValue, 0.015625))
 
                         ' Entries for one unit are joined with ", " and each ends with an inch
                         ' mark.
@@ -234,8 +234,8 @@ Partial Public Class Description
                                     ' Both sizes must be positive, so a single zero suppresses the
                                     ' line.
                                     If sashWidth > 0 And sashHeight > 0 Then
-                                        Dim fracValue1 As String = Num2Frac(MathHelpers.Round(sashWidth, 0.015625))
-                                        Dim fracValue2 As String = Num2Frac(MathHelpers.Round(sashHeight, 0.015625))
+                                        Dim fracValue1 As String = CommonConstants.Num2Frac(MathHelpers.Round(sashWidth, 0.015625))
+                                        Dim fracValue2 As String = CommonConstants.Num2Frac(MathHelpers.Round(sashHeight, 0.015625))
 
                                         SashDimDescription = "Reference Sash Size " & fracValue1 & """ x " & fracValue2 & """"
                                     End If
@@ -294,9 +294,9 @@ Partial Public Class Description
                                     ' …", Actual …"".
                                     If Not Dim3 Is Nothing AndAlso Dim3.Visible = True Then
                                         If WorkingDescription <> "" Then WorkingDescription &= ", "
-                                        WorkingDescription &= "Nominal " & Num2Frac(MathHelpers.Round(Dim3.Value, 0.015625)) & """"
+                                        WorkingDescription &= "Nominal " & CommonConstants.Num2Frac(MathHelpers.Round(Dim3.Value, 0.015625)) & """"
                                         If WorkingDescription <> "" Then WorkingDescription &= ", "
-                                        WorkingDescription &= "Actual " & Num2Frac(MathHelpers.Round(Panel.Width, 0.015625)) & """"
+                                        WorkingDescription &= "Actual " & CommonConstants.Num2Frac(MathHelpers.Round(Panel.Width, 0.015625)) & """"
                                     End If
                                 End If
                             End If

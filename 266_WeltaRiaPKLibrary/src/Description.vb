@@ -211,7 +211,7 @@ Partial Public Class Description
         Dim strReturnValue As String = ""
         If Not oLinkedWindow Is Nothing Then
             Dim strProductCode As String = DescBuild_ReturnAdditionalLineItem_WildcardLookup(strCommonProductCode)
-            strReturnValue = PK_LookupAttribute(oLinkedWindow, "302", strDescrGroup, strProductCode, "-")
+            strReturnValue = CommonConstants.PK_LookupAttribute(oLinkedWindow, "302", strDescrGroup, strProductCode, "-")
         End If
 
         Return strReturnValue
@@ -250,7 +250,7 @@ Partial Public Class Description
             strReturnValue = DescBuild_ReturnUnitType(oWindow)
         End If
 
-        Return PK_LookupAttribute(oWindow, "362", strDescrGroup, strReturnValue, "-")
+        Return CommonConstants.PK_LookupAttribute(oWindow, "362", strDescrGroup, strReturnValue, "-")
     End Function
 
     ''' <summary>
@@ -260,9 +260,9 @@ Partial Public Class Description
         Dim strReturnValue As String = ""
 
         If CC_IsFieldService(oWindow) Then
-            strReturnValue = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Replacement Item", True)
+            strReturnValue = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Replacement Item", True)
         Else
-            strReturnValue = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Unit Type", True)
+            strReturnValue = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Unit Type", True)
         End If
 
         Return strReturnValue

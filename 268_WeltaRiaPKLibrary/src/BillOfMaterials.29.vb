@@ -285,7 +285,7 @@ Partial Public Class BillOfMaterials
                 Dim WoodPanel As New CommonLibrary.MultilevelBomPart(frameProfile, 1)
                 ' The doubled quotes inside the string produce literal inch marks after each
                 ' fractional size.
-                WoodPanel.Description = "Raised Panel (" & Num2Frac(win.Width) & """ X " & Num2Frac(win.Height) & """)"
+                WoodPanel.Description = "Raised Panel (" & CommonConstants.Num2Frac(win.Width) & """ X " & CommonConstants.Num2Frac(win.Height) & """)"
                 AddNewPartInstruction(WoodPanel, "Part Orientation", "Raised Panel")
                 AddNewPartInstruction(WoodPanel, "Part Type", "Wood Panel")
                 AddNewPartInstruction(WoodPanel, "Profile", frameProfile)

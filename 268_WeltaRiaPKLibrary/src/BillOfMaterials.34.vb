@@ -149,9 +149,9 @@ Partial Public Class BillOfMaterials
             ' The variable names do not match the questions they read. strLocation holds
             ' "Which Piece", strBeadHolder holds "Location" and strCutAngle holds "Include
             ' Bead Holder". The later branches test these values.
-            strLocation = GetQuestionCurrentBackEndValue(RootWindow, "Component Parts", "Which Piece", True, "")
-            strBeadHolder = GetQuestionCurrentBackEndValue(RootWindow, "Component Parts", "Location", True, "")
-            strCutAngle = GetQuestionCurrentBackEndValue(RootWindow, "Component Parts", "Include Bead Holder", True, "")
+            strLocation = CommonConstants.GetQuestionCurrentBackEndValue(RootWindow, "Component Parts", "Which Piece", True, "")
+            strBeadHolder = CommonConstants.GetQuestionCurrentBackEndValue(RootWindow, "Component Parts", "Location", True, "")
+            strCutAngle = CommonConstants.GetQuestionCurrentBackEndValue(RootWindow, "Component Parts", "Include Bead Holder", True, "")
 
             strInstruction = ""
             strDW_Color = ""
@@ -172,8 +172,8 @@ Partial Public Class BillOfMaterials
                     strDW_ColorFinish = CSSharedFunctions.GetSpeciesFinishColorDescription(RootWindow, "Wood Part", "Interior", True).DW_ColorFinish
                     strDW_Material = CSSharedFunctions.GetSpeciesFinishColorDescription(RootWindow, "Wood Part", "Exterior", True).DW_Material
                 Case Else
-                    strInstruction = GetQuestionCurrentBackEndValue(RootWindow, "Component Parts", "Finish Type", True, "")
-                    strDW_Color = GetQuestionCurrentBackEndValue(RootWindow, "Component Parts", "Color", True, "")
+                    strInstruction = CommonConstants.GetQuestionCurrentBackEndValue(RootWindow, "Component Parts", "Finish Type", True, "")
+                    strDW_Color = CommonConstants.GetQuestionCurrentBackEndValue(RootWindow, "Component Parts", "Color", True, "")
                     If strDW_Color = "" Then
                         strDW_Color = strInstruction
                     End If
@@ -598,7 +598,7 @@ Partial Public Class BillOfMaterials
                     AddComponentPartPackagingScheduleAndRoutings_Vinyl(Common)
 
                     Dim args As Object() = {Common}
-                    Dim strFinInstruct As String = GetQuestionCurrentBackEndValue(RootWindow, "Component Parts", "Finish Type", True, "")
+                    Dim strFinInstruct As String = CommonConstants.GetQuestionCurrentBackEndValue(RootWindow, "Component Parts", "Finish Type", True, "")
                     ' Primed Latex and Unfinished parts get no paint shop routing.
                     If strFinInstruct <> "Primed Latex" And strFinInstruct <> "Unfinished" Then
                         LibraryObject.RunPKLibraryClassFunction(1029, "BillOfMaterials_Routings_AssemblyInstructions", "AddBradedorPaintShopRoutingsAndInstructions", args)

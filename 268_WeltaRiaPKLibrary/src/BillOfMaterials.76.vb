@@ -1,5 +1,5 @@
 Imports TormeVex.CommonConstants
-Imports CSharedFunctions_AM = WeltaRia.CSSharedFunctions
+Imports CSharedFunctions_AM = WeltaRia.PKLibrary.CSSharedFunctions
 Imports TormeVex
 
 Partial Public Class BillOfMaterials

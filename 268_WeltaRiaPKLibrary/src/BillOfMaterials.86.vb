@@ -40,10 +40,10 @@ Partial Public Class BillOfMaterials
         Dim model As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", _
                                                              "Model", True)
 
-        bSingleSliding = WeltaRia.PKLibrary.CC_IsSingleSliding(oWindow)
-        bDoubleSliding = WeltaRia.PKLibrary.CC_IsDoubleSliding(oWindow)
-        bTripleSliding = WeltaRia.PKLibrary.CC_IsTripleSliding(oWindow)
-        bQuadSliding = WeltaRia.PKLibrary.CC_IsQuadSliding(oWindow)
+        bSingleSliding = CSSharedFunctions.CC_IsSingleSliding(oWindow)
+        bDoubleSliding = CSSharedFunctions.CC_IsDoubleSliding(oWindow)
+        bTripleSliding = CSSharedFunctions.CC_IsTripleSliding(oWindow)
+        bQuadSliding = CSSharedFunctions.CC_IsQuadSliding(oWindow)
         bVistaLuxeCollection = (oWindow.SeriesName.ToString = "VistaLuxe Collection")
         bSpecialSliding = bSingleSliding Or bDoubleSliding Or bTripleSliding Or bQuadSliding
         bResult = bVistaLuxeCollection And bSpecialSliding

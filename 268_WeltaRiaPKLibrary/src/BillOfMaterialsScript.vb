@@ -420,7 +420,7 @@ Partial Public Class BillOfMaterials
                 Dim dt As DataTable = BOM_GetFieldsFromItemMasters(Me.LibraryObject, oPart.ID, "MaterialCost")
                 If dt IsNot Nothing Then
 
-                    For Each dr As Data.DataRow In dt.Rows
+                    For Each dr As System.Data.DataRow In dt.Rows
                         If dr IsNot Nothing Then
                             If IsDBNull(dr("MaterialCost")) = False Then
                                 If IsNumeric(dr("MaterialCost")) = True Then

@@ -212,7 +212,7 @@ Partial Public Class BillOfMaterials
                     Dim bCornerSection = False
                     If Not CurType.Contains("Corner Section") Then
 
-                        Dim UnitType As String = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
+                        Dim UnitType As String = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
                              "Casing-Jambs-Trim", "Display Unit", True, "")
 
                         ' Both "No" and an empty answer mean there is no display unit to mention.
@@ -302,11 +302,11 @@ Partial Public Class BillOfMaterials
                     ' "Jamb Depth" question.
                     Dim JambDepth As String = GetInstructionValues(CType(tempMultilevelBom, MultilevelBom).Instructions("Overall Jamb Depth (Fractional Inches)"))
                     If JambDepth = "" Then
-                        JambDepth = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
+                        JambDepth = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
                             "Casing-Jambs-Trim", "Jamb Depth", True, "")
                     End If
 
-                    Dim JambsApplied As String = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
+                    Dim JambsApplied As String = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
                         "Casing-Jambs-Trim", "Jambs Applied", True, "")
                     ' Only an exact "Yes" adds the jamb size to the text and the size. "No" and an
                     ' empty answer leave the box size two-dimensional.
@@ -371,7 +371,7 @@ Partial Public Class BillOfMaterials
                             WorkOrderDescription &= JambDepth & " Jambs, No Jambs, "
                         End If
 
-                        Dim CasingStop As String = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
+                        Dim CasingStop As String = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
                             "Casing-Jambs-Trim", "Casing Stops", True, "")
                         ' Only these three answers are mapped; any other casing-stop answer adds
                         ' nothing.
@@ -383,7 +383,7 @@ Partial Public Class BillOfMaterials
                             WorkOrderDescription &= "No Casing Stop, "
                         End If
 
-                        Dim OffsetJambs As String = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Offset Jambs", True, "")
+                        Dim OffsetJambs As String = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Offset Jambs", True, "")
                         If OffsetJambs = "All Sides Offset" Then
                             WorkOrderDescription &= "All Sides Offset Jambs, "
                         End If
@@ -434,11 +434,11 @@ Partial Public Class BillOfMaterials
                     If CC_IsVinyl(CType(Common.Windows(0), WeltaRia.Window)) Then
                         Dim WindowJambPvc As String = GetInstructionValues(CType(tempMultilevelBom, MultilevelBom).Instructions("Overall Jamb Depth (Fractional Inches)"))
                         If WindowJambPvc = "" Then
-                            WindowJambPvc = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
+                            WindowJambPvc = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
                                 "Casing-Jambs-Trim", "Jamb Depth", True, "")
                         End If
 
-                        Dim WindowJambsApplied As String = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
+                        Dim WindowJambsApplied As String = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
                             "Casing-Jambs-Trim", "Jambs Applied", True, "")
                         If WindowJambsApplied = "Yes" Then
                             WorkOrderDescription = WorkOrderDescription & WindowJambPvc & " Jambs, Jambs Applied, "
@@ -448,7 +448,7 @@ Partial Public Class BillOfMaterials
                             WorkOrderDescription = WorkOrderDescription & WindowJambPvc & " Jambs, No Jambs, "
                         End If
 
-                        Dim CasingStopPvc As String = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
+                        Dim CasingStopPvc As String = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
                             "Casing-Jambs-Trim", "Casing Stops", True, "")
                         If CasingStopPvc = "Yes, Applied" Then
                             WorkOrderDescription &= "Casing Stop Applied, "
@@ -458,7 +458,7 @@ Partial Public Class BillOfMaterials
                             WorkOrderDescription &= "No Casing Stop, "
                         End If
 
-                        Dim WindowoffsetJambs As String = GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
+                        Dim WindowoffsetJambs As String = CommonConstants.GetQuestionCurrentBackEndValue(Common.Windows(0).ParentWrapping, _
                         "Casing-Jambs-Trim", "Offset Jambs", True, "")
                         If WindowoffsetJambs = "All Sides Offset" Then
                             WorkOrderDescription &= "All Sides Offset Jambs, "
@@ -965,7 +965,7 @@ Partial Public Class BillOfMaterials
                         If GrilleFinish = "" Then
                             ' An empty finish instruction falls back to the "Grille Finish"
                             ' question of OriginalCommon's first window.
-                            GrilleFinish = GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0), _
+                            GrilleFinish = CommonConstants.GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0), _
                                "Species-Finish-Color", "Grille Finish", True, "")
                         End If
                     End If
@@ -1468,9 +1468,9 @@ Partial Public Class BillOfMaterials
                     Next TempTempMultilevelBom
 
                     If ExteriorCasingPro.Length > 0 Then WorkOrderDescription &= ExteriorCasingPro & ", "
-                    Dim ExteriorCasingPlacement As String = GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0).ParentWrapping, _
+                    Dim ExteriorCasingPlacement As String = CommonConstants.GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0).ParentWrapping, _
                         "Casing-Jambs-Trim", "Exterior Casing/Accessories", True, "")
-                    Dim SillNosing As String = GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0).ParentWrapping, _
+                    Dim SillNosing As String = CommonConstants.GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0).ParentWrapping, _
                          "Casing-Jambs-Trim", "Sill Nosing", True, "")
 
                     If (WhichPiece <> "Sill") Then
@@ -1497,7 +1497,7 @@ Partial Public Class BillOfMaterials
                         If FrameColorExt.Length > 0 Then WorkOrderDescription &= FrameColorExt & " Exterior, "
                     End If
 
-                    Dim CasingPlacement As String = GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0).ParentWrapping, _
+                    Dim CasingPlacement As String = CommonConstants.GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0).ParentWrapping, _
                         "Casing-Jambs-Trim", "Casing Placement", True, "")
                     ' The casing placement is printed only when no piece is named; a named piece
                     ' prints "Which Piece" instead.
@@ -1528,7 +1528,7 @@ Partial Public Class BillOfMaterials
                     Dim bComponentPartKit As Boolean = (GetInstructionValues(CType(tempMultilevelBom, MultilevelBom).Instructions("Unit Type")).StartsWith("Component Part Kit"))
                     If bComponentPartKit = True Then WorkOrderDescription = WorkOrderTypeFromDimensionSheet & " Only,"
 
-                    InteriorCasingPlacement = GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0).ParentWrapping, _
+                    InteriorCasingPlacement = CommonConstants.GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0).ParentWrapping, _
                             "Casing-Jambs-Trim", "Interior Casing/Accessories", True, "")
                     If InteriorCasingPlacement.Length > 0 Then WorkOrderDescription = WorkOrderDescription & InteriorCasingPlacement & ", "
 
@@ -1587,7 +1587,7 @@ Partial Public Class BillOfMaterials
 
                     ' The same variable is reused for the casing placement question; the interior
                     ' casing answer above has already been printed.
-                    InteriorCasingPlacement = GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0).ParentWrapping, _
+                    InteriorCasingPlacement = CommonConstants.GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0).ParentWrapping, _
                         "Casing-Jambs-Trim", "Casing Placement", True, "")
                     If InteriorCasingPlacement <> "" Then WorkOrderDescription = WorkOrderDescription & (InteriorCasingPlacement & ", ")
 
@@ -2056,7 +2056,7 @@ Partial Public Class BillOfMaterials
 
                     WorkOrderDescription = "Screen, "
 
-                    Dim CompPartSeries As String = GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0), _
+                    Dim CompPartSeries As String = CommonConstants.GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0), _
                         "Component Parts", "Component Series", True, "")
                     If CompPartSeries.Length > 0 Then WorkOrderDescription = WorkOrderDescription & CompPartSeries & ", "
 
@@ -2367,7 +2367,7 @@ Partial Public Class BillOfMaterials
             ' back-ordered FSC unit therefore reads "<FSC answer>, Component Back-Order, <rest>".
             ' ExtraFields must be a clsNameValueCollection for this cast to succeed. The first
             ' matching entry ends the search.
-            For Each clsX In CType(Common.ExtraFields, TormeVex.NameValue.clsNameValueCollection)
+            For Each clsX In CType(Common.ExtraFields, TormeVex.NameValue.clsNameValueList)
                 If clsX.Name = "Description_ExtraFields_SpecialInformation" And clsX.Value = "CBO" Then
                     WorkOrderDescription = "Component Back-Order, " & WorkOrderDescription
                     Exit For
@@ -2375,7 +2375,7 @@ Partial Public Class BillOfMaterials
             Next
             ' The FSC answer is read from OriginalCommon's first window; "No" and an empty answer
             ' add nothing.
-            Dim strFSCUnit = GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0), _
+            Dim strFSCUnit = CommonConstants.GetQuestionCurrentBackEndValue(OriginalCommon.Windows(0), _
                 "Species-Finish-Color", "FSC Unit", True, "")
             If strFSCUnit.Length > 0 Then
                 If strFSCUnit <> "No" Then

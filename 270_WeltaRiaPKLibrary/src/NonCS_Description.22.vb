@@ -334,7 +334,7 @@ Partial Public Class NonCS_Description
         ''' </summary>
         ''' <returns>The Item, formatted and ready to use</returns>
         Public Function PrintItem() As String
-            Dim sbDescription As New Text.StringBuilder
+            Dim sbDescription As New System.Text.StringBuilder
             sbDescription.Append(m_sItemPrefix)
             ' Only KeyAndValue writes the delimiter. Any other DisplayType value writes just
             ' ItemPrefix and ItemSuffix. Example: KeyDisplay "Width", Delimeter ": ", ValueDisplay
@@ -496,7 +496,7 @@ Partial Public Class NonCS_Description
 
 
         Public Function PrintSegment(ByVal AllEndLines As Boolean, ByRef LastItemEndsLine As Boolean) As String
-            Dim sbDescription As New Text.StringBuilder
+            Dim sbDescription As New System.Text.StringBuilder
             LastItemEndsLine = False
 
             ' Items print in list order, so Sort must run first for Order to take effect. Hidden

@@ -4,8 +4,8 @@ Option Explicit On
 Imports System
 Imports PK3
 Imports PK1
-Imports PKDataNew = PKDataAccess.DataAccess
-Imports PKBASE = PKDataAccess.Base
+Imports PKDataNew = WeltaRia.PKLibrary.PKDataAccess.DataAccess
+Imports PKBASE = WeltaRia.PKLibrary.PKDataAccess.Base
 Imports WeltaRia.PKLibrary.PKDataAccess
 Imports DataAccessInterface
 

@@ -50,8 +50,12 @@ namespace TormeVex
             UpNearest,
             UpOrClosest,
             vsaRound,
-            WithinFivePercent
-        }
+            WithinFivePercent,
+            Away,
+            HalfUp,
+            High,
+            roundHalfUp
+    }
 
         /// <summary>The value rounded to a multiple of tolerance (a tolerance of 0 or less rounds to a whole number).</summary>
         public static double Round(double value, double tolerance = 1, RoundDirection direction = RoundDirection.Nearest)

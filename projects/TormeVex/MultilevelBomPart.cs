@@ -11,6 +11,13 @@ namespace TormeVex
             Instructions = new MultilevelBomInstructionList();
         }
 
+        /// <summary>A part of that code, used that many times.</summary>
+        public MultilevelBomPart(string ID, double Value = 1) : this()
+        {
+            this.ID = ID;
+            this.Value = Value;
+        }
+
         public string ID { get; set; }
 
         public double Value { get; set; }

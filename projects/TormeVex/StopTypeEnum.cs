@@ -9,6 +9,7 @@ namespace TormeVex
         OverrideStop,
         e_HardStop,
         e_Warning,
-        LineCanceled
+        LineCanceled,
+        None
     }
 }

@@ -3,6 +3,13 @@ namespace TormeVex
     /// <summary>The web page a configurator runs in; Unknown for the desktop program.</summary>
     public enum WebConfiguratorContext
     {
-        Unknown
+        Unknown,
+        e5SeriesPartConfigurator,
+        eAutomationPartConfigurator,
+        eModelConstruction,
+        eNone,
+        Inspire,
+        Vendo,
+        WebDealerEntry
     }
 }

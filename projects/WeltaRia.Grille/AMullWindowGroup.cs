@@ -18,5 +18,8 @@ namespace WeltaRia
         public int WrapID { get; set; }
 
         public Guid ID { get; set; }
+
+        /// <summary>The units mulled together.</summary>
+        public WindowList Windows { get; set; } = new WindowList();
     }
 }

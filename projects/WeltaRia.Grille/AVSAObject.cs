@@ -30,12 +30,12 @@ namespace WeltaRia
         }
 
         /// <summary>Answers a dimension of the window set and records who answered it.</summary>
-        public virtual void TrackDimensionChange(Dimension dimension, Answer answer, AnsweredBy answeredBy)
+        public virtual void TrackDimensionChange(Dimension dimension, Answer answer, AnsweredBy answeredBy = AnsweredBy.Code)
         {
             dimension.SetCurrentAnswerAndAnsweredBy(answer, answeredBy);
         }
         /// <summary>Sets up what the PK window set reads from the database; a PK class adds its own.</summary>
-        public virtual void TrackDimensionChange(Dimension dimension, string value, AnsweredBy answeredBy)
+        public virtual void TrackDimensionChange(Dimension dimension, string value, AnsweredBy answeredBy = AnsweredBy.Code)
         {
             Answer answer = dimension.Answers.Find(a => a.BackendName == value);
             if (answer != null)
@@ -49,18 +49,18 @@ namespace WeltaRia
                 dimension.SetValueAndAnsweredBy(number, answeredBy);
             }
         }
-        public virtual void TrackDimensionChange(Dimension dimension, float value, AnsweredBy answeredBy)
+        public virtual void TrackDimensionChange(Dimension dimension, float value, AnsweredBy answeredBy = AnsweredBy.Code)
         {
             dimension.SetValueAndAnsweredBy(value, answeredBy);
         }
         /// <summary>Answers a question with a value and records who answered it.</summary>
-        public virtual void TrackQuestionChange(Question question, float value, AnsweredBy answeredBy)
+        public virtual void TrackQuestionChange(Question question, float value, AnsweredBy answeredBy = AnsweredBy.Code)
         {
             question.CurrentFloatValue = value;
             question.AnsweredBy = answeredBy;
         }
         /// <summary>Answers a question with the answer of that backend name, or with the text as its value.</summary>
-        public virtual void TrackQuestionChange(Question question, string value, AnsweredBy answeredBy)
+        public virtual void TrackQuestionChange(Question question, string value, AnsweredBy answeredBy = AnsweredBy.Code)
         {
             Answer answer = question.Answers.Find(a => a.BackendName == value);
             if (answer != null)
@@ -73,7 +73,7 @@ namespace WeltaRia
             }
             question.AnsweredBy = answeredBy;
         }
-        public virtual void TrackQuestionChange(Question question, Answer answer, AnsweredBy answeredBy)
+        public virtual void TrackQuestionChange(Question question, Answer answer, AnsweredBy answeredBy = AnsweredBy.Code)
         {
             question.CurrentAnswer = answer;
             question.AnsweredBy = answeredBy;

@@ -30,5 +30,16 @@ namespace WeltaRia
                 rounded = Math.Round(steps, MidpointRounding.AwayFromZero);
             return rounded * Tolerance;
         }
+
+        /// <summary>The value to that many decimals (as Math.Round, which a PK class's Round hides).</summary>
+        public double Round(double Value, int Decimals = 0)
+        {
+            return Math.Round(Value, Decimals);
+        }
+
+        public decimal Round(decimal Value, int Decimals = 0)
+        {
+            return Math.Round(Value, Decimals);
+        }
     }
 }

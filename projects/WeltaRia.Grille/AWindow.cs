@@ -18,8 +18,8 @@ namespace WeltaRia
         public List<Glass> glass { get; } = new List<Glass>();
         public AGrilleApp Grilleapp { get; set; }
         public AGrillePattern Grillepattern { get; set; }
-        public List<AGrilleApp> AllGrilleApps { get; set; } = new List<AGrilleApp>();
-        public List<AGrillePattern> AllGrillePatterns { get; set; } = new List<AGrillePattern>();
+        public GrilleAppList AllGrilleApps { get; set; } = new GrilleAppList();
+        public GrillePatternList AllGrillePatterns { get; set; } = new GrillePatternList();
 
         public AGrilleApp GetGrilleApp(int GAI)
         {

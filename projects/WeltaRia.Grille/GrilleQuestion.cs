@@ -19,5 +19,13 @@ namespace WeltaRia
         public string MarketingText { get; set; }
 
         public int ID { get; set; }
+
+        public string InfoLinkURL { get; set; }
+        public string InfoLinkIconURL { get; set; }
+        public string InfoLinkToolTipMessage { get; set; }
+        public TormeVex.StopTypeEnum StopType { get; set; }
+
+        /// <summary>What the grille question asks.</summary>
+        public GrilleQuestionType GrilleQuestionType { get; set; }
     }
 }

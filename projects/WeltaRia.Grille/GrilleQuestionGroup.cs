@@ -1,3 +1,5 @@
+using System.Collections.Generic;
+
 namespace WeltaRia
 {
     /// <summary>The grille questions of a window.</summary>
@@ -22,5 +24,28 @@ namespace WeltaRia
         public GrilleQuestion GrilleTypeQuestion { get; set; }
 
         public GrilleQuestion GrillePatternQuestion { get; set; }
+
+        /// <summary>The group's questions: its grille type and grille pattern questions.</summary>
+        public List<GrilleQuestion> GrilleQuestions
+        {
+            get
+            {
+                List<GrilleQuestion> questions = new List<GrilleQuestion>();
+                if (GrilleTypeQuestion != null) questions.Add(GrilleTypeQuestion);
+                if (GrillePatternQuestion != null) questions.Add(GrillePatternQuestion);
+                return questions;
+            }
+        }
+
+        public void HideAllQuestions()
+        {
+            foreach (GrilleQuestion question in GrilleQuestions)
+                question.Visible = false;
+        }
+
+        public bool HasVisibleQuestions
+        {
+            get { return GrilleQuestions.Exists(q => q.Visible); }
+        }
     }
 }

@@ -7,5 +7,6 @@ namespace WeltaRia
         Point GetStartPoint();
         Point GetEndPoint();
         float Length { get; }
+        ISegment CloneMe();
     }
 }

@@ -17,6 +17,22 @@ namespace WeltaRia
             this.EndY = EndY;
         }
 
+        /// <summary>The segment a drawn line stands for.</summary>
+        public LineSegment(ZALDETIA.Controls.RenderControl.Primes.DrawLine Line) : this(Line.X1, Line.Y1, Line.X2, Line.Y2)
+        {
+        }
+
+        /// <summary>The slope (rise over run; infinite for a vertical line) and the angle in radians.</summary>
+        public double CalculateSlope()
+        {
+            return (EndY - StartY) / (double)(EndX - StartX);
+        }
+
+        public double CalculateAngle()
+        {
+            return Math.Atan2(EndY - StartY, EndX - StartX);
+        }
+
         public SegmentTypes SegmentType
         {
             get { return SegmentTypes.Line; }
@@ -35,6 +51,12 @@ namespace WeltaRia
         public float Length
         {
             get { return (float)Math.Sqrt((EndX - StartX) * (EndX - StartX) + (EndY - StartY) * (EndY - StartY)); }
+        }
+
+        /// <summary>A copy of the segment.</summary>
+        public ISegment CloneMe()
+        {
+            return (ISegment)MemberwiseClone();
         }
     }
 }

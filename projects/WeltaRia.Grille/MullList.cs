@@ -12,5 +12,28 @@ namespace WeltaRia
         public MullList()
         {
         }
+
+        /// <summary>Adds the mull unless the list holds it already.</summary>
+        public void AddUnique(Mull Item)
+        {
+            if (!Contains(Item))
+                Add(Item);
+        }
+
+        public void AddRangeUnique(IEnumerable<Mull> Items)
+        {
+            foreach (Mull item in Items)
+                AddUnique(item);
+        }
+
+        /// <summary>The mulls both lists hold.</summary>
+        public MullList SetIntersection(MullList Other)
+        {
+            MullList common = new MullList();
+            foreach (Mull item in this)
+                if (Other.Contains(item))
+                    common.AddUnique(item);
+            return common;
+        }
     }
 }

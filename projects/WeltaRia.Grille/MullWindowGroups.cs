@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
-    /// <summary>The mull window groups of a window set.</summary>
-    public class MullWindowGroups
+    /// <summary>A group of mulled units the PK libraries read (a mull window group).</summary>
+    public class MullWindowGroups : AMullWindowGroup
     {
     }
 }

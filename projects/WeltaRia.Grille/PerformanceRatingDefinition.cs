@@ -20,6 +20,12 @@ namespace WeltaRia
         public string BackendName { get; set; }
         public string Description { get; set; }
         public PerformanceRatingDefinitionVisibility Visibility { get; set; }
+        public string DisplayName { get; set; }
+        public int Order { get; set; }
+
+        /// <summary>What is shown when the rating does not apply, and when it is not set.</summary>
+        public string NotApplicableValue { get; set; }
+        public string NotSetValue { get; set; }
     }
 
     /// <summary>The performance ratings a window group reports.</summary>

@@ -42,5 +42,23 @@ namespace WeltaRia
         {
             get { return Find(g => g.ID == id); }
         }
+
+        /// <summary>The first question of that backend name in the groups; Nothing when there is none.</summary>
+        public Question FindQuestion(string BackendName)
+        {
+            foreach (QuestionGroup group in this)
+            {
+                Question question = group.Questions[BackendName];
+                if (question != null)
+                    return question;
+            }
+            return null;
+        }
+
+        /// <summary>The group of that backend name (as text IDs callers pass).</summary>
+        public QuestionGroup ItemByID(string BackendName)
+        {
+            return this[BackendName];
+        }
     }
 }

@@ -46,5 +46,11 @@ namespace WeltaRia
         {
             get { return (float)(Radius * Math.Abs(EndAngle - StartAngle) * Math.PI / 180); }
         }
+
+        /// <summary>A copy of the segment.</summary>
+        public ISegment CloneMe()
+        {
+            return (ISegment)MemberwiseClone();
+        }
     }
 }

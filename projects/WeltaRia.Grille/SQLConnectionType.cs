@@ -5,6 +5,9 @@ namespace WeltaRia.Data
     {
         OLEDB,
         SQLite,
-        SQLServer
+        SQLServer,
+        Access,
+        MSAccess,
+        MySQL
     }
 }

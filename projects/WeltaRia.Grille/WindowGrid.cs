@@ -9,7 +9,7 @@ namespace WeltaRia
 
         private static string Key(GridPosition Position)
         {
-            return Position.RowIndex + "," + Position.ColumnIndex;
+            return Position.Row + "," + Position.Column;
         }
 
         public void SetWindow(GridPosition Position, AWindow Window)

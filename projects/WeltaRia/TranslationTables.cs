@@ -142,6 +142,9 @@ namespace WeltaRia
         eWindowTranslations,
         eWSDimensionTranslations,
         eWSDATranslations,
-        eWDATranslations
+        eWDATranslations,
+        CustomDescriptionAttributes,
+        StandardPKLibraryMessages,
+        UserSpecifiedLabels
     }
 }

@@ -9,5 +9,8 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     public abstract class ADrawItems : IDrawItems
     {
         public abstract RectangleF GetThisPrimeBounds();
+
+        /// <summary>True when the item keeps its own color while selected.</summary>
+        public bool KeepColorWhenSelected;
     }
 }

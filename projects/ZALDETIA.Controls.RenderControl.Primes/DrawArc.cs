@@ -74,5 +74,18 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         {
             return PrimeHelper.CompareEnds(X1, Y1, X2, Y2, Other.X1, Other.Y1, Other.X2, Other.Y2);
         }
+
+        /// <summary>The start angle and the sweep, in radians; the width of the arc's circle.</summary>
+        public float StartAngleR { get { return (float)(StartAngle * Math.PI / 180); } }
+        public float EndAngleR { get { return (float)(SweepAngle * Math.PI / 180); } }
+        public float Width { get { return 2 * Radius; } }
+
+        /// <summary>An arc from one absolute angle to another, in degrees.</summary>
+        public static DrawArc GenerateFromAbsoluteStartEndAngles(float CenterX, float CenterY, float Radius, float StartAngle, float EndAngle, bool Reverse, float LineWidth, Color LineColor, int LineStyle)
+        {
+            return Reverse
+                ? new DrawArc(CenterX, CenterY, Radius, EndAngle, StartAngle, LineWidth, LineColor, LineStyle)
+                : new DrawArc(CenterX, CenterY, Radius, StartAngle, EndAngle, LineWidth, LineColor, LineStyle);
+        }
     }
 }

@@ -101,5 +101,15 @@ namespace ZALDETIA.Controls.RenderControl.Primes
             }
             return bounds;
         }
+
+        /// <summary>The region's outline color, its fill (Fill), and the image it is filled with.</summary>
+        public Color LineColor;
+        public PrimeFill FillPrime { get { return Fill; } set { Fill = value; } }
+        public string ImagePath;
+
+        public void SetImage(string Path)
+        {
+            ImagePath = Path;
+        }
     }
 }

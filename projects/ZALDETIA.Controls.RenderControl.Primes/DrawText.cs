@@ -32,5 +32,23 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         {
             return new RectangleF(X, Y, 0, Height);
         }
+
+        // The names the PK libraries use for the text's corner, height, color, text and angle.
+        public float X1 { get { return X; } set { X = value; } }
+        public float Y1 { get { return Y; } set { Y = value; } }
+        public float Size { get { return Height; } set { Height = value; } }
+        public Color FontColor { get { return TextColor; } set { TextColor = value; } }
+        public string TextToDraw { get { return Text; } set { Text = value; } }
+        public float Angle { get { return Rotation; } set { Rotation = value; } }
+
+        /// <summary>True when the text scales with the drawing; true when it turns about its corner.</summary>
+        public bool ScaleSize;
+        public bool RotateAtCorner = true;
+
+        /// <summary>The rectangle the text covers, each character taken as 0.6 of its height wide.</summary>
+        public RectangleF GetThisPrimeRect()
+        {
+            return new RectangleF(X, Y, (Text ?? "").Length * Height * 0.6f, Height);
+        }
     }
 }

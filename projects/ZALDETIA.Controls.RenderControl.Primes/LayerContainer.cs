@@ -40,5 +40,10 @@ namespace ZALDETIA.Controls.RenderControl.Primes
             clone.oPrimes = new ArrayList(oPrimes);
             return clone;
         }
+
+        /// <summary>The layer's color, whether it is hidden, and its place in the drawing order.</summary>
+        public Color color;
+        public bool Invisible;
+        public int DrawOrder;
     }
 }

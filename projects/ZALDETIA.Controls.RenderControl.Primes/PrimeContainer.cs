@@ -41,5 +41,8 @@ namespace ZALDETIA.Controls.RenderControl.Primes
                 return all.Limits;
             }
         }
+
+        /// <summary>The ID of the object the container draws.</summary>
+        public System.Guid ID;
     }
 }

@@ -13,6 +13,8 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         BackSlash,
         RightDiagonal,
         FillDiagForward,
-        HorizontalBrick
+        HorizontalBrick,
+        Empty,
+        FILL_INVISIBLE
     }
 }

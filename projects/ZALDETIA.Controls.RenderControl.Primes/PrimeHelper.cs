@@ -15,6 +15,19 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     {
         private const float EndTolerance = 0.0001f;
 
+        public static double ConvertDegreesToRadians(double Degrees)
+        {
+            return Degrees * Math.PI / 180;
+        }
+
+        /// <summary>Turns the point about the pivot by that many degrees, counterclockwise.</summary>
+        public static void Rotate(ref PointF Point, double Degrees, PointF Pivot)
+        {
+            double radians = ConvertDegreesToRadians(Degrees);
+            double dx = Point.X - Pivot.X, dy = Point.Y - Pivot.Y;
+            Point = new PointF((float)(Pivot.X + dx * Math.Cos(radians) - dy * Math.Sin(radians)), (float)(Pivot.Y + dx * Math.Sin(radians) + dy * Math.Cos(radians)));
+        }
+
         public static double ConvertRadiansToDegrees(double Radians)
         {
             return Radians * 180.0 / Math.PI;

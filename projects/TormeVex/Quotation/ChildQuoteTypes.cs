@@ -6,6 +6,7 @@ namespace TormeVex.Quotation
         Copy,
         Revision,
         Warranty,
-        Child
+        Child,
+        FieldService
     }
 }

@@ -8,6 +8,7 @@ namespace TormeVex.Quotation
         NotSpecified,
         Revision,
         Cancelled,
-        Parked
+        Parked,
+        New_quote
     }
 }

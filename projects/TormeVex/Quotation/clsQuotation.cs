@@ -184,5 +184,12 @@ namespace TormeVex.Quotation
         public byte Custom5Tiny { get; set; }
         public byte Custom6Tiny { get; set; }
         public QuotePaymentList QuotePayments { get; set; } = new QuotePaymentList();
+
+        /// <summary>The price book the quote is priced in.</summary>
+        public int PriceBook { get; set; }
+
+        /// <summary>Where and how the quote ships (an AddressInfo).</summary>
+        public object quoteShippingInfo { get; set; }
+        public Guid ShippingMethodID { get; set; }
     }
 }

@@ -32,10 +32,21 @@ Public Interface IComponent
     Function Copy(ByVal SourceComponent As IComponent) As Boolean
     Function UpdateStartPoint(ByVal NewPoint As PointD) As Boolean
     Function UpdateEndPoint(ByVal NewPoint As PointD) As Boolean
+    Function GetSerialization(ByVal ForStandard As Boolean, ByVal ForHashCode As Boolean) As String
 End Interface
 
 ''' <summary>An advanced drawing parametric (ADP): a shape made of components, bound to a window, window set or mull.</summary>
 Public Interface IAdvancedDrawingParametric
+    Property StartX() As Double
+    Property StartY() As Double
+    Property Width() As Double
+    Property Height() As Double
+    Property HeadLength() As Double
+    Property ShortSide() As Double
+    Property Radius() As Double
+    Property Facing() As FacingTypes
+    Property Shape() As ExtendedShapes
+    Property Components() As List(Of IComponent)
     Property AssignedWindowset() As AWindowset
     Function GenerateComponentsFromShape(ByVal SourceShape As ExtendedShapes) As Boolean
     Function GetMeasurementInfo(ByVal SourceMeasurementType As ExtendedMeasurementTypes) As IMeasurementInfo
@@ -87,6 +98,7 @@ End Interface
 Public Interface IMeasurementInfo
     ReadOnly Property SizingMethod() As MeasurementSizingMethods
     Property SizingMethodSetByUser() As Boolean
+    Function GetSerialization(ByVal ForStandard As Boolean, ByVal ForHashCode As Boolean) As String
 End Interface
 
 ''' <summary>A drawing detail an ADP draws on top of its components.</summary>

@@ -42,15 +42,22 @@ Public Enum ParentADPTypes
     FullManagement
 End Enum
 
-''' <summary>Where an ADP reports its dimensions when it draws them.</summary>
-<Flags()>
-Public Enum StandardDimensionReportingLocations
-    None = 0
-    Top = 1
-    Bottom = 2
-    Left = 4
-    Right = 8
-End Enum
+''' <summary>Which of its dimensions an ADP reports when it draws them, and how.</summary>
+Public Class StandardDimensionReportingLocations
+    Public Property Width As Boolean
+    Public Property Height As Boolean
+    Public Property Radius As Boolean
+    Public Property Shape As Boolean
+    Public Property ShowComponentDimensions As Boolean
+    Public Property ELMLength As Boolean
+
+    ''' <summary>The decimals a reported value is rounded to.</summary>
+    Public Property DecimalTolerance As Integer = 3
+
+    ''' <summary>The text reported instead of an ELM's length, when set, and how far from it.</summary>
+    Public Property ELMLengthTextOverride As String = ""
+    Public Property ELMReportingOffset As Double
+End Class
 
 ''' <summary>How a dimensioning template aligns a component.</summary>
 Public Enum ComponentAlignmentOptions

@@ -1,8 +1,29 @@
-' A row of a PK attribute table as PKDataAccess hands it out, which no part holds.
+' A row of a PK attribute table as PKDataAccess hands it out, which no part holds: the row's
+' table, its three keys and its value, copied from the data access's record.
 Partial Public Class PKDataAccess
 
     ''' <summary>One row of an attribute table.</summary>
     Public Class AttributeRecord
+        Public Property GroupID As Integer
+        Public Property Attr1 As String
+        Public Property Attr2 As String
+        Public Property Attr3 As String
+        Public Property AttrValue As String
+
+        ''' <summary>The row's first key, as the description tables name it.</summary>
+        Public ReadOnly Property AttrName As String
+            Get
+                Return Attr1
+            End Get
+        End Property
+
+        Public Sub New(ByVal Source As WeltaRia.FullAttributeRecord)
+            GroupID = Source.GroupID
+            Attr1 = Source.Attr1
+            Attr2 = Source.Attr2
+            Attr3 = Source.Attr3
+            AttrValue = Source.AttrValue
+        End Sub
     End Class
 
 End Class

@@ -4,8 +4,16 @@
 Public Class ADPAssignedDimensionInfo
 End Class
 
+''' <summary>Units framed together in a common frame: the units (WIDs), the mulls between them and the group's name.</summary>
+Public Class FrameGroup
+    Public Property WIDs As New WindowList
+    Public Property Mulls As New MullList
+    Public Property GroupName As String = ""
+End Class
+
 ''' <summary>The frame groups of a unit's common frame.</summary>
 Public Class FrameGroupCollection
+    Inherits List(Of FrameGroup)
 End Class
 
 
@@ -71,3 +79,18 @@ Public Enum CCInfo
     NoTrapSSide
     NoTrapTSide
 End Enum
+
+''' <summary>The price books the PK libraries name by year.</summary>
+Public Enum ePricebook
+    Pricebook2019
+End Enum
+
+Namespace Global.TormeVex.Enumerations
+
+    ''' <summary>The kinds of part a geometric BOM part is made as (passed as its part class).</summary>
+    Public Enum BOMPartType
+        WoodPart
+        AluminumExtrusion
+    End Enum
+
+End Namespace

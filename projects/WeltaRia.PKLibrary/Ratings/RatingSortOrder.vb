@@ -3,4 +3,8 @@ Public Enum RatingSortOrder
   None
   Ascending
   Descending
+  AscendingSort
+  DescendingSort
+  eDesc
+  SortByHeight
 End Enum

@@ -4,20 +4,31 @@
 Public MustInherit Class NonCS_BillOfMaterials
     Inherits VSAPKLibrary
 
+    ''' <summary>Where in the BOM a custom value or condition is asked for: the unit and the parent assembly and part.</summary>
+    Public Class BOMValueAttributes
+        Public Property ReferenceWindow As AWindow
+        Public Property ParentAssemblyID As Integer
+        Public Property ParentAssemblyPartID As Integer
+    End Class
+
     ''' <summary>What a custom BOM value is computed for.</summary>
     Public Class CustomBOMValueParam
+        Public Property Attributes As New BOMValueAttributes
     End Class
 
     ''' <summary>What a custom BOM value condition is evaluated for.</summary>
     Public Class CustomBOMValueConditionParam
+        Public Property Attributes As New BOMValueAttributes
     End Class
 
     ''' <summary>The window whose BOM an exclusion condition is evaluated for.</summary>
     Public Class CustomWindowBOMExclusionConditionParam
+        Public Property SourceWindow As AWindow
     End Class
 
-    ''' <summary>The wrapping whose BOM an exclusion condition is evaluated for.</summary>
+    ''' <summary>The wrapping (its common) whose BOM an exclusion condition is evaluated for.</summary>
     Public Class CustomWrappingBOMExclusionConditionParam
+        Public Property SourceCommon As AVSACommon
     End Class
 
     Protected Overridable Function CustomBOMValue(FunctionName As String, Params As CustomBOMValueParam) As String

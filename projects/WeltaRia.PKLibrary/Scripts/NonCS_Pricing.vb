@@ -37,6 +37,10 @@ Public MustInherit Class NonCS_Pricing
         ''' <summary>The amount, kept within MinValue and MaxValue; IsSet once a rule set it.</summary>
         Public Property Value As Single
         Public Property IsSet As Boolean
+
+        ''' <summary>True for a modifier that is not kept with the price; true when it is shown even at 0.</summary>
+        Public Property Temporary As Boolean
+        Public Property VisibleWhenZero As Boolean
     End Class
 
     ''' <summary>The price modifiers of one priced object.</summary>
@@ -165,7 +169,7 @@ Public MustInherit Class NonCS_Pricing
         Public Property Operation As String
         Public Property RuleID As Integer
         Public Property BaseValue As Single
-        Public Property IsCustom As Boolean
+        Public Property NoFormat As Boolean
     End Class
 
     Protected m_Common As AVSACommon
@@ -179,8 +183,8 @@ Public MustInherit Class NonCS_Pricing
     Public ReadOnly Property PricingHistory As New List(Of PricingHistoryEntry)
 
     ''' <summary>Records that a rule set a modifier (see PricingHistoryEntry).</summary>
-    Protected Sub AddPricingHistory(ByVal ModName As String, ByVal Value As Single, ByVal WindowIndex As Integer, ByVal SubUnitIndex As Integer, Optional ByVal SubUnitType As SubUnitTypes = SubUnitTypes.NotSpecified, Optional ByVal MullIndex As Integer = -1, Optional ByVal Operation As String = "=", Optional ByVal RuleID As Integer = 0, Optional ByVal BaseValue As Single = 0, Optional ByVal IsCustom As Boolean = False)
-        PricingHistory.Add(New PricingHistoryEntry With {.ModName = ModName, .Value = Value, .WindowIndex = WindowIndex, .SubUnitIndex = SubUnitIndex, .SubUnitType = SubUnitType, .MullIndex = MullIndex, .Operation = Operation, .RuleID = RuleID, .BaseValue = BaseValue, .IsCustom = IsCustom})
+    Protected Sub AddPricingHistory(ByVal ModName As String, ByVal Value As Single, Optional ByVal WindowIndex As Integer = -1, Optional ByVal SubUnitIndex As Integer = -1, Optional ByVal SubUnitType As SubUnitTypes = SubUnitTypes.NotSpecified, Optional ByVal MullIndex As Integer = -1, Optional ByVal Operation As String = "=", Optional ByVal RuleID As Integer = 0, Optional ByVal BaseValue As Single = 0, Optional ByVal blnNoFormat As Boolean = False)
+        PricingHistory.Add(New PricingHistoryEntry With {.ModName = ModName, .Value = Value, .WindowIndex = WindowIndex, .SubUnitIndex = SubUnitIndex, .SubUnitType = SubUnitType, .MullIndex = MullIndex, .Operation = Operation, .RuleID = RuleID, .BaseValue = BaseValue, .NoFormat = blnNoFormat})
     End Sub
 
     ''' <summary>True when the question exists and is shown.</summary>

@@ -49,4 +49,28 @@ Public MustInherit Class NonCS_WindowQuestionFiltering
     End Sub
     Public Overridable Sub WindowQuestionFiltering(ByVal SourceWindow As AWindow)
     End Sub
+    ''' <summary>Evaluates a custom condition of the question filtering rules; a condition the PK does not handle is not met.</summary>
+    Protected Overridable Function CustomCondition(ByVal FunctionName As String, ByVal Params As CustomWindowQuestionFilterConditionParam) As Boolean
+        Return False
+    End Function
+
+    Protected Overridable Function CustomCondition(ByVal FunctionName As String, ByVal Params As CustomGrilleFilterConditionParam) As Boolean
+        Return False
+    End Function
+
+    Protected Overridable Function CustomCondition(ByVal FunctionName As String, ByVal Params As CustomGrilleAppQuestionFilterConditionParam) As Boolean
+        Return False
+    End Function
+
+    Protected Overridable Function CustomCondition(ByVal FunctionName As String, ByVal Params As CustomWrappingQuestionFilterConditionParam) As Boolean
+        Return False
+    End Function
+
+    ''' <summary>Runs a custom action of the question filtering rules; the PK's class runs those it handles.</summary>
+    Protected Overridable Sub CustomAction(ByVal FunctionName As String, ByVal Params As CustomWindowQuestionFilterActionParam)
+    End Sub
+
+    Protected Overridable Sub CustomAction(ByVal FunctionName As String, ByVal Params As CustomWrappingQuestionFilterActionParam)
+    End Sub
+
 End Class
