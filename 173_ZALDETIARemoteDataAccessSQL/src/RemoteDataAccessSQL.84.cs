@@ -8,9 +8,7 @@ using System.Linq;
 using System.Collections.Generic;
 using System.Globalization;
 using Newtonsoft.Json;
-using UpdatePKBusinessLogic.SAMModels;
 using CommonQuotation = TormeVex.Quotation;
-using BaseCampIntegration.POCO;
 using WeltaRia.Log;
 using ResourceSchedulingClassLibrary;
 using ParadigmPlusWebCommon = WeltaRia.WebCommon;
@@ -588,7 +586,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     byte[] bytHashedValue = null;
 
                     // Get the Salt for this user from the database
-                    bytSalt = this.GetSavedSaltForUser(UserID, sqlConnection);
+                    bytSalt = GetSavedSaltForUser(UserID, sqlConnection);
                     // With no saved salt the hashed value stays null and is passed as a null
                     // parameter to GetGroups.
                     if (bytSalt != null)

@@ -173,5 +173,24 @@ namespace TormeVex
         {
             return Math.Min(start1, end1) < Math.Max(start2, end2) && Math.Min(start2, end2) < Math.Max(start1, end1);
         }
+
+        /// <summary>
+        /// "(###)###-####" from the first ten characters of a number that includes its area code;
+        /// a shorter number is kept as it is and null gives "".
+        /// </summary>
+        public static string FormatPhoneNumber(string PhoneNumber)
+        {
+            if (PhoneNumber == null)
+                return "";
+            if (PhoneNumber.Length < 10)
+                return PhoneNumber;
+            return "(" + PhoneNumber.Substring(0, 3) + ")" + PhoneNumber.Substring(3, 3) + "-" + PhoneNumber.Substring(6, 4);
+        }
+
+        /// <summary>The amount as currency text in the current culture (e.g. "$1,234.50").</summary>
+        public static string FormatCurrencyValue(double Value)
+        {
+            return Value.ToString("C");
+        }
     }
 }

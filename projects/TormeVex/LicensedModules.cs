@@ -4,6 +4,8 @@ namespace TormeVex
     public enum LicensedModules
     {
         Quotes,
-        WarrantyPortal
+        WarrantyPortal,
+        Configurator,
+        None
     }
 }

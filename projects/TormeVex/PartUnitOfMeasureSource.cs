@@ -5,5 +5,6 @@ namespace TormeVex
     {
         Undefined,
         PartCutUnitOfMeasure,
+        NotSpecified
     }
 }

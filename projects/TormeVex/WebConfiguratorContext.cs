@@ -4,6 +4,7 @@ namespace TormeVex
     public enum WebConfiguratorContext
     {
         Unknown,
+        NotSet,
         e5SeriesPartConfigurator,
         eAutomationPartConfigurator,
         eModelConstruction,

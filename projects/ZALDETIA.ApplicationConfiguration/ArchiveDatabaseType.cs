@@ -6,6 +6,9 @@ namespace ZALDETIA.ApplicationConfiguration
         BrabeRen,
         CalnoVio,
         TrackPoint,
-        FENMERO
+        FENMERO,
+        eArchiveQuote,
+        eArchiveScans,
+        eArchiveProductStructure
     }
 }

@@ -5,7 +5,7 @@ namespace TormeVex.Quotation
     /// takes per unit of the line; the charge types pick the parts the dealer and the customer pay.
     /// The totals are set by ChargeList.ComputePricing.
     /// </summary>
-    public class Charge
+    public partial class Charge
     {
         public string ChargeName { get; set; }
         public InstallationChargeTypes DealerChargeType { get; set; }
@@ -13,7 +13,7 @@ namespace TormeVex.Quotation
         public decimal DealerLaborPrice { get; set; }
         public decimal DealerMaterialPrice { get; set; }
         public decimal DealerChargeQuantity { get; set; } = 1;
-        public int DealerTaxSelection { get; set; }
+        public InstallationTaxSelections DealerTaxSelection { get; set; }
 
         /// <summary>The dealer price of the charge for one unit of the line.</summary>
         public decimal TotalDealerPrice { get; set; }

@@ -7,6 +7,10 @@ namespace TormeVex.Quotation
         Revision,
         Warranty,
         Child,
+        Returns,
+        PC,
+        CreditMemo,
+        OPTION_QUOTE,
         FieldService
     }
 }

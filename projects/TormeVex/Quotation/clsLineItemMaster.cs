@@ -5,8 +5,18 @@ using System.Xml;
 namespace TormeVex.Quotation
 {
     /// <summary>A quote line: the master, the line items and sub-lines under it, and its drawings.</summary>
-    public class clsLineItemMaster
+    public partial class clsLineItemMaster
     {
+        public clsLineItemMaster()
+        {
+        }
+
+        /// <summary>A master with the line number.</summary>
+        public clsLineItemMaster(int number)
+        {
+            Number = number;
+        }
+
         public Guid LineItemMasterID { get; set; } = Guid.NewGuid();
 
         public string LineItemMasterName { get; set; }
@@ -28,7 +38,7 @@ namespace TormeVex.Quotation
 
         public List<clsLineItem> LineItems { get; } = new List<clsLineItem>();
 
-        public List<clsLineItemMaster> LineItemMasters { get; } = new List<clsLineItemMaster>();
+        public LineItemMasterList LineItemMasters { get; } = new LineItemMasterList();
 
         /// <summary>The names of the drawing files of this line.</summary>
         public List<string> DrawingFileNames { get; } = new List<string>();
@@ -235,6 +245,7 @@ namespace TormeVex.Quotation
         public byte[] UnitConfigurationNative
         {
             get { return UnitConfiguration == null ? null : Zip.ZipData(UnitConfiguration); }
+            set { UnitConfiguration = value == null ? null : Zip.UnZipData(value); }
         }
 
         public byte[] SerializedDrawingPrimesNative { get; set; }

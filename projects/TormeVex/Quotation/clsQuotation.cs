@@ -6,7 +6,7 @@ using System.Xml;
 namespace TormeVex.Quotation
 {
     /// <summary>A quote: its header, project, lines and attachments.</summary>
-    public class clsQuotation : IEnumerable
+    public partial class clsQuotation : IEnumerable
     {
         /// <summary>The configurator preferences saved with the quote.</summary>
         public TormeVex.Preferences.clsPreferencesList ConfiguratorPreferences { get; set; }
@@ -61,7 +61,7 @@ namespace TormeVex.Quotation
         public Guid QuoteVerificationStatusModifiedUserID { get; set; }
 
         /// <summary>The ten user-defined fields of the quote.</summary>
-        public string[] ExtraFields { get; } = new string[10];
+        public string[] ExtraFields { get; set; } = new string[10];
 
         /// <summary>How this quote came from its parent.</summary>
         public ChildQuoteTypes ChildType { get; set; }
@@ -184,12 +184,5 @@ namespace TormeVex.Quotation
         public byte Custom5Tiny { get; set; }
         public byte Custom6Tiny { get; set; }
         public QuotePaymentList QuotePayments { get; set; } = new QuotePaymentList();
-
-        /// <summary>The price book the quote is priced in.</summary>
-        public int PriceBook { get; set; }
-
-        /// <summary>Where and how the quote ships (an AddressInfo).</summary>
-        public object quoteShippingInfo { get; set; }
-        public Guid ShippingMethodID { get; set; }
     }
 }

@@ -1,21 +1,23 @@
 namespace TormeVex.Scheduling
 {
-    /// <summary>A scheduling workstation a report belongs to.</summary>
+    /// <summary>A workstation (work centre step) of a route or schedule: its daily capacity and the
+    /// capacity a work order or schedule uses on it.</summary>
     public class Workstation
     {
-
-        public float CapacityUsed { get; set; }
-
-        public float MaxCapacity { get; set; }
-
         public int ID { get; set; }
+
+        public string Name { get; set; } = string.Empty;
 
         public string Dept { get; set; }
 
         public string Description { get; set; }
 
-        public string Name { get; set; }
-
         public string Sequence { get; set; }
+
+        public double MaxCapacity { get; set; }
+
+        public double CapacityUsed { get; set; }
+
+        public int MasterScheduleID { get; set; }
     }
 }

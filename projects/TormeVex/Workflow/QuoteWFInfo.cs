@@ -8,8 +8,23 @@ namespace TormeVex
     /// A quote's workflow: the workflow it runs, its start and length in days, its tasks and their
     /// links, the notifications waiting on it and the history entries not yet saved.
     /// </summary>
-    public class QuoteWFInfo
+    public partial class QuoteWFInfo
     {
+        public QuoteTaskList TasksToDelete { get; set; } = new QuoteTaskList();
+        public List<int> GroupIDs { get; set; } = new List<int>();
+
+        /// <summary>Points each link's tasks at the quote's task objects with the same IDs.</summary>
+        public void UpdateLinks()
+        {
+            foreach (QuoteWFLink link in TaskLinks)
+            {
+                if (link.ParentTask != null)
+                    link.ParentTask = Tasks.Find(t => t.TaskID == link.ParentTask.TaskID) ?? link.ParentTask;
+                if (link.ChildTask != null)
+                    link.ChildTask = Tasks.Find(t => t.TaskID == link.ChildTask.TaskID) ?? link.ChildTask;
+            }
+        }
+
         public Guid QuoteID { get; set; }
         public string QuoteNumber { get; set; }
         /// <summary>The quote's client, whose licence holds the unavailable dates.</summary>

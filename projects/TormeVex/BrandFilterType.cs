@@ -1,0 +1,13 @@
+namespace TormeVex
+{
+    public enum BrandFilterType
+    {
+        NoFilter,
+        ClientAssociate,
+        DualAssociate,
+        UserAssociate,
+        OEMOnly,
+        OEMAndOwnerBrand,
+
+    }
+}
