@@ -306,7 +306,7 @@ Public MustInherit Class AADPGroupManager
         If oOuterSizingComponents.Components.Count > 0 Then
             ' A Separate outline means the members do not form one shape, so managed sizing is
             ' switched off. The property setter also raises ManageSizingChanged.
-            If oOuterSizingComponents.Shape = ShapeTypes.Separate AndAlso Me.ManageSizing = True Then
+            If oOuterSizingComponents.Shape = ExtendedShapes.Separate AndAlso Me.ManageSizing = True Then
                 Me.ManageSizing = False
             End If
         End If

@@ -39,11 +39,11 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                     Case "ID"
                         If FoundStandardValue.Length > 0 Then ID = New Guid(FoundStandardValue)
                     Case "AssignedWindowID"
-                        If FoundStandardValue.Length > 0 Then AssignedWindowID = New Guid(FoundStandardValue)
+                        If FoundStandardValue.Length > 0 Then oAssignedWindowID = New Guid(FoundStandardValue)
                     Case "AssignedWindowsetID"
-                        If FoundStandardValue.Length > 0 Then AssignedWindowsetID = New Guid(FoundStandardValue)
+                        If FoundStandardValue.Length > 0 Then oAssignedWindowsetID = New Guid(FoundStandardValue)
                     Case "AssignedMullID"
-                        If FoundStandardValue.Length > 0 Then AssignedMullID = New Guid(FoundStandardValue)
+                        If FoundStandardValue.Length > 0 Then oAssignedMullID = New Guid(FoundStandardValue)
                     Case "StartX"
                         If FoundStandardValue.Length > 0 Then StartX = Double.Parse(FoundStandardValue, System.Globalization.CultureInfo.InvariantCulture)
                     Case "StartY"

@@ -1,5 +1,7 @@
 Imports WeltaRia.PKLibrary.ClassLibraryFunctions
 Imports WeltaRia.PKLibrary.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.DrawingHelpers
 Partial Public MustInherit Class AAdvacnedDrawingParametric
     Inherits WeltaRia.ASerializableADP
     Implements IAdvancedDrawingParametric, System.ComponentModel.INotifyPropertyChanged

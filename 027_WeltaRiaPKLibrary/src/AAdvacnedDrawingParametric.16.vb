@@ -16,7 +16,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
     ''' component and recurses until it gets back to OriginPoint. Each call returns its own
     ''' piece followed by everything the deeper calls found.
     ''' </summary>
-    Private Function GetComponentsFromOuterCalculationV2(SourceComponents As IComponent(), OriginPoint As PointD, LastPoint As PointD, LastComponent As IComponent, ReverseCompare As Boolean, AutoCorrectComponentDirections As Boolean, CurrentIteration As Integer) As IComponent()
+    Private Shared Function GetComponentsFromOuterCalculationV2(SourceComponents As IComponent(), OriginPoint As PointD, LastPoint As PointD, LastComponent As IComponent, ReverseCompare As Boolean, AutoCorrectComponentDirections As Boolean, CurrentIteration As Integer) As IComponent()
         Dim Result As New List(Of IComponent)
         Dim NextPoint As PointD = LastPoint
         Dim ConnectedComponents As New List(Of IComponent)

@@ -272,8 +272,8 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                                 Dim pos = manager.GetADPPosition(Me)
                                 ' An empty position means this drawing is not placed in the
                                 ' grid, so no column is looked up. Any column that is not
-                                ' Fixed reports a sync; no width values are compared.
-                                If pos <> ADPGridPosition.Empty AndAlso manager.ColumnDefinitions(pos.Column).SizingMethod <> RowColumnSizingMethods.Fixed Then
+                                ' Absolute (fixed) reports a sync; no width values are compared.
+                                If pos <> ADPGridPosition.Empty AndAlso manager.ColumnDefinitions(pos.Column).SizingMethod <> ADPGridManagerColumnSizingMethods.Absolute Then
                                     Return True
                                 End If
                             End If
@@ -289,8 +289,8 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                             manager = ParentADP
                             If manager IsNot Nothing Then
                                 Dim pos = manager.GetADPPosition(Me)
-                                ' Any row that is not Fixed reports a sync.
-                                If pos <> ADPGridPosition.Empty AndAlso manager.RowDefinitions(pos.Row).SizingMethod <> RowColumnSizingMethods.Fixed Then
+                                ' Any row that is not Absolute (fixed) reports a sync.
+                                If pos <> ADPGridPosition.Empty AndAlso manager.RowDefinitions(pos.Row).SizingMethod <> ADPGridManagerRowSizingMethods.Absolute Then
                                     Return True
                                 End If
                             End If

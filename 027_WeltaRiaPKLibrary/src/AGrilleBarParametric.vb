@@ -89,9 +89,9 @@ Public MustInherit Class AGrilleBarParametric
             CurComp = Nothing
             Select Case CurSegment.SegmentType
                 Case ParadigmPlus.SegmentTypes.Line
-                    CurComp = New LineComponent(CurSegment)
+                    CurComp = New LineComponent(DirectCast(CurSegment, LineSegment))
                 Case ParadigmPlus.SegmentTypes.Radius
-                    CurComp = New RadiusComponent(CurSegment, True)
+                    CurComp = New RadiusComponent(DirectCast(CurSegment, RadiusSegment), True)
             End Select
             If Not IsNothing(CurComp) Then Components.Add(CurComp)
         Next

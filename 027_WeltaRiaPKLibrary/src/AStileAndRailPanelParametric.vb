@@ -96,7 +96,7 @@ Public MustInherit Class AStileAndRailPanelParametric
     ''' fields directly. No PropertyChanged is raised, and the FixedPosition rule is not applied
     ''' again.
     ''' </summary>
-    Public Shadows Sub CopyFromExisting(ByVal SourceObject As AStileAndRailPanelParametric)
+    Public Overloads Sub CopyFromExisting(ByVal SourceObject As AStileAndRailPanelParametric)
         DirectCast(Me, AAdvacnedDrawingParametric).CopyFromExisting(SourceObject)
         iRowIndex = SourceObject.iRowIndex
         iColumnIndex = SourceObject.iColumnIndex

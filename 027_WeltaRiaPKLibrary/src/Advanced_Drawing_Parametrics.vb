@@ -326,7 +326,7 @@ Public Class GeneralShapeParametric
         Me.Facing = SourceWindow.Facing
         Me.Width = SourceWindow.Width
         Me.Height = SourceWindow.Height
-        Me.Shape = SourceWindow.WindowType
+        Me.Shape = CType(SourceWindow.WindowType, ExtendedShapes)
         ' Frame dimension names are keyed by the window type. Head, short side and radius are
         ' copied only when the named dimension exists; otherwise their defaults stay.
         If Not IsNothing(SourceWindow.Dimensions.Item(WeltaRia.Dimension.ReservedDimensionNames.ApplyReservedDimensionName(SourceWindow.WindowType, WeltaRia.Dimension.ReservedDimensionTypes.FrameHead))) Then
@@ -348,7 +348,7 @@ Public Class GeneralShapeParametric
             Me.Width = SourceWindowset.Dimensions.GetDimensionValue(Dimension.ReservedDimensionNames.ApplyReservedDimensionName(SharedLibrary.GetTipToTipType(SourceWindowset), Dimension.ReservedDimensionTypes.TipToTipWidth))
             Me.Height = SourceWindowset.Dimensions.GetDimensionValue(Dimension.ReservedDimensionNames.ApplyReservedDimensionName(SharedLibrary.GetTipToTipType(SourceWindowset), Dimension.ReservedDimensionTypes.TipToTipHeight))
             Me.Facing = SourceWindowset.Facing
-            Me.Shape = SourceWindowset.Shape
+            Me.Shape = CType(SourceWindowset.Shape, ExtendedShapes)
             Me.ShortSide = SourceWindowset.Dimensions.GetDimensionValue(Dimension.ReservedDimensionNames.ApplyReservedDimensionName(SharedLibrary.GetTipToTipType(SourceWindowset), Dimension.ReservedDimensionTypes.TipToTipFrameShortSide), Me.ShortSide)
             Me.HeadLength = SourceWindowset.Dimensions.GetDimensionValue(Dimension.ReservedDimensionNames.ApplyReservedDimensionName(SharedLibrary.GetTipToTipType(SourceWindowset), Dimension.ReservedDimensionTypes.TipToTipFrameHead), Me.HeadLength)
             Me.Radius = SourceWindowset.Dimensions.GetDimensionValue(Dimension.ReservedDimensionNames.ApplyReservedDimensionName(SharedLibrary.GetTipToTipType(SourceWindowset), Dimension.ReservedDimensionTypes.TipToTipFrameRadius), Me.Radius)
@@ -358,7 +358,7 @@ Public Class GeneralShapeParametric
             Me.Facing = SourceWindowset.Facing
             Me.Width = SourceWindowset.Width
             Me.Height = SourceWindowset.Height
-            Me.Shape = SourceWindowset.Shape
+            Me.Shape = CType(SourceWindowset.Shape, ExtendedShapes)
             ' Overall frame dimension names are not keyed by shape, unlike the per-window
             ' lookup.
             If Not IsNothing(SourceWindowset.Dimensions.Item(WeltaRia.Dimension.ReservedDimensionNames.ApplyReservedDimensionName(WeltaRia.Dimension.ReservedDimensionTypes.OverallFrameHead))) Then

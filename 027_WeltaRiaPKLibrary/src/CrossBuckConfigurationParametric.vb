@@ -208,7 +208,7 @@ Public Class CrossBuckConfigurationParametric
 
 
             'Offset the axes
-            ParentParametric.GenerateOffsetShape(New OffsetSettings(OffsetSettings.OffsetTypes.Inner, 0.1, 0.1, 0.1, 0.1))
+            ParentParametric.GenerateOffsetShape(New OffsetSettings(0.1, 0.1, 0.1, 0.1))
 
 
             'First thing is to get the rails correctly

@@ -232,7 +232,7 @@ Public Enum ExtendedShapes
   Tudor
   Unknown
   VertRectArch
-
+  Separate
 End Enum
 
 Public Enum ExtendedTwoDimensionalShapes

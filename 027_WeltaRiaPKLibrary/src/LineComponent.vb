@@ -133,6 +133,11 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
     ''' Copies the fields directly, including sID, so the new line shares this line's ID. Points
     ''' are not passed through FixAproximationError again.
     ''' </summary>
+    ''' <summary>A copy of a component known to be a LineComponent (callers pass it as an IComponent).</summary>
+    Public Sub New(ByVal SourceComponent As IComponent)
+        Me.New(DirectCast(SourceComponent, LineComponent))
+    End Sub
+
     Public Sub New(ByVal SourceItem As LineComponent)
         Me.New()
         Me.DefaultPrimeLineWidth = SourceItem.DefaultPrimeLineWidth
@@ -482,17 +487,17 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
                     ' by that exact stored end point, so callers can compare it directly with
                     ' the end points.
                     For i As Integer = 0 To GetIntersectionPoints.Count - 1
-                        If SharedLibrary.MathHelpers.PointsAreEqual(StartPoint, GetIntersectionPoints(i)) Then : GetIntersectionPoints(i) = Me.StartPoint
-                        ElseIf SharedLibrary.MathHelpers.PointsAreEqual(EndPoint, GetIntersectionPoints(i)) Then : GetIntersectionPoints(i) = Me.EndPoint
-                        ElseIf SharedLibrary.MathHelpers.PointsAreEqual(CompairComponent.StartPoint, GetIntersectionPoints(i)) Then : GetIntersectionPoints(i) = CompairComponent.StartPoint
-                        ElseIf SharedLibrary.MathHelpers.PointsAreEqual(CompairComponent.EndPoint, GetIntersectionPoints(i)) Then : GetIntersectionPoints(i) = CompairComponent.EndPoint
+                        If SharedLibrary.MathHelpers.PointsAreEqual(StartPoint, GetIntersectionPoints.Item(i)) Then : GetIntersectionPoints.Item(i) = Me.StartPoint
+                        ElseIf SharedLibrary.MathHelpers.PointsAreEqual(EndPoint, GetIntersectionPoints.Item(i)) Then : GetIntersectionPoints.Item(i) = Me.EndPoint
+                        ElseIf SharedLibrary.MathHelpers.PointsAreEqual(CompairComponent.StartPoint, GetIntersectionPoints.Item(i)) Then : GetIntersectionPoints.Item(i) = CompairComponent.StartPoint
+                        ElseIf SharedLibrary.MathHelpers.PointsAreEqual(CompairComponent.EndPoint, GetIntersectionPoints.Item(i)) Then : GetIntersectionPoints.Item(i) = CompairComponent.EndPoint
                         End If
                     Next
                 End If
 
                 For i As Integer = 0 To GetIntersectionPoints.Count - 1
                     For r As Integer = i + 1 To GetIntersectionPoints.Count - 1
-                        If SharedLibrary.MathHelpers.PointsAreEqual(GetIntersectionPoints(i), GetIntersectionPoints(r)) Then
+                        If SharedLibrary.MathHelpers.PointsAreEqual(GetIntersectionPoints.Item(i), GetIntersectionPoints.Item(r)) Then
                             GetIntersectionPoints.RemoveAt(r)
                         End If
                     Next

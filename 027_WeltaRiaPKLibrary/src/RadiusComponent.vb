@@ -261,6 +261,11 @@ Public Class RadiusComponent
     End Sub
 
 
+    ''' <summary>A copy of a component known to be a RadiusComponent (callers pass it as an IComponent).</summary>
+    Public Sub New(ByVal SourceComponent As IComponent)
+        Me.New(DirectCast(SourceComponent, RadiusComponent))
+    End Sub
+
     Public Sub New(ByVal SourceItem As RadiusComponent)
         Me.New()
         Me.DefaultPrimeLineWidth = SourceItem.DefaultPrimeLineWidth

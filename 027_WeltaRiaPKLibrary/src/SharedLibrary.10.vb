@@ -587,11 +587,11 @@ Partial Public Class SharedLibrary
                 'need rounding- value is not evenly divisible
                 If temp < 0 Then
                     ' For negatives, UpFromZero makes Up move away from zero and Down toward
-                    ' it, while ToZero makes Up the larger value. Example, -7.3 at tolerance
-                    ' 0.25: UpFromZero gives Down -7.25 and Up -7.5; ToZero gives Up -7.25 and
+                    ' it, while UpToZero makes Up the larger value. Example, -7.3 at tolerance
+                    ' 0.25: UpFromZero gives Down -7.25 and Up -7.5; UpToZero gives Up -7.25 and
                     ' Down -7.5.
                     Select Case NegativeValueRoundingOption
-                        Case MathHelpers.NegativeNumberRoundingOptions.ToZero
+                        Case MathHelpers.NegativeNumberRoundingOptions.UpToZero
                             RoundUpTarget = Math.Truncate(temp) * Tolerance
                             RoundDownTarget = (Math.Truncate(temp) - 1) * Tolerance
                         Case MathHelpers.NegativeNumberRoundingOptions.UpFromZero
@@ -612,7 +612,7 @@ Partial Public Class SharedLibrary
                         Else
                             ' An exact tie goes to RoundUpTarget. Example: 7.375 at 0.25 gives
                             ' 7.5, and -7.375 gives -7.5 under UpFromZero but -7.25 under
-                            ' ToZero.
+                            ' UpToZero.
                             ret = RoundUpTarget
                         End If
                     Case GeneralMath.RoundDirection.Down

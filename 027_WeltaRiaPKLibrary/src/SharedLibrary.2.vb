@@ -279,7 +279,7 @@ Partial Public Class SharedLibrary
   ''' CommonLogicValues.Unknown, unlocked and left out of the attribute display.
   ''' </summary>
   Public Shared Function GenerateDimension(ByVal BackendName As String, _
-                                           ByVal DisplayName As String) As Object
+                                           ByVal DisplayName As String) As WeltaRia.Dimension
     Return SharedLibrary.GenerateDimension(BackendName, DisplayName, _
                                            False, -1, _
                                            False, _
@@ -291,7 +291,7 @@ Partial Public Class SharedLibrary
   End Function
   Public Shared Function GenerateDimension(ByVal BackendName As String, _
                                            ByVal DisplayName As String, _
-                                           ByVal QuestionType As WeltaRia.QuestionTypes) As Object
+                                           ByVal QuestionType As WeltaRia.QuestionTypes) As WeltaRia.Dimension
     Return SharedLibrary.GenerateDimension(BackendName, DisplayName, _
                                            False, -1, _
                                            False, _
@@ -304,7 +304,7 @@ Partial Public Class SharedLibrary
   Public Shared Function GenerateDimension(ByVal BackendName As String, _
                                            ByVal DisplayName As String, _
                                            ByVal QuestionType As WeltaRia.QuestionTypes, _
-                                           ByVal MeasurementType As WeltaRia.MeasurementTypes) As Object
+                                           ByVal MeasurementType As WeltaRia.MeasurementTypes) As WeltaRia.Dimension
     Return SharedLibrary.GenerateDimension(BackendName, DisplayName, _
                                            False, -1, _
                                            False, _
@@ -318,7 +318,7 @@ Partial Public Class SharedLibrary
                                            ByVal DisplayName As String, _
                                            ByVal QuestionType As WeltaRia.QuestionTypes, _
                                            ByVal MeasurementType As WeltaRia.MeasurementTypes, _
-                                           ByVal DefaultValue As Single) As Object
+                                           ByVal DefaultValue As Single) As WeltaRia.Dimension
     Return SharedLibrary.GenerateDimension(BackendName, DisplayName, _
                                            False, DefaultValue, _
                                            False, _

@@ -72,7 +72,7 @@ Partial Public Class SharedLibrary
             For Each win As AWindow In SourceWindowset.Windows
                 ' A window is counted once per matching entry. A location listed twice adds
                 ' that window and its mull twice.
-                For Each loc In listLocations
+                For Each loc As WeltaRia.StandardWindowLocations In listLocations
                     If win.WindowLocation = loc Then
                         dblValue += win.Width
                         If Not win.RightMull Is Nothing Then
@@ -108,7 +108,7 @@ Partial Public Class SharedLibrary
             Dim dblValue As Single = 0
             Dim dblRightMatchMull As Single = 0
             For Each win As AWindow In SourceWindowset.Windows
-                For Each loc In listLocations
+                For Each loc As WeltaRia.StandardWindowLocations In listLocations
                     If win.WindowLocation = loc Then
                         If Not win.RightMull Is Nothing Then
                             ' RightCorner is left empty on purpose. Its mull is still added

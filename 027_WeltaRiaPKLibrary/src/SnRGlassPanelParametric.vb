@@ -313,7 +313,7 @@ Public Class SnRGlassPanelParametric
             Dim oNewComponent As IComponent = oComponent
             ' A radius with a negative sweep is replaced by its reversed form before its segment
             ' is made.
-            If oComponent.ComponentType = Objects.ComponentTypes.Radius AndAlso CType(oComponent, RadiusComponent).SweepAngle < 0 Then
+            If oComponent.ComponentType = ComponentTypes.Radius AndAlso CType(oComponent, RadiusComponent).SweepAngle < 0 Then
                 'make sure its always a positive radius
                 oNewComponent = CType(oComponent, RadiusComponent).GenerateReverseLine
             End If
@@ -326,7 +326,7 @@ Public Class SnRGlassPanelParametric
         SourceGlass.DOSegments.Clear()
         For Each oComponent As IComponent In oDLODetail.Components
             Dim oNewComponent As IComponent = oComponent
-            If oComponent.ComponentType = Objects.ComponentTypes.Radius AndAlso CType(oComponent, RadiusComponent).SweepAngle < 0 Then
+            If oComponent.ComponentType = ComponentTypes.Radius AndAlso CType(oComponent, RadiusComponent).SweepAngle < 0 Then
                 'make sure its always a positive radius
                 oNewComponent = CType(oComponent, RadiusComponent).GenerateReverseLine
             End If

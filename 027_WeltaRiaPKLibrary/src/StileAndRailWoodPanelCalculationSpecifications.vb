@@ -58,6 +58,7 @@ Public Class StileAndRailWoodPanelCalculationSpecifications
         FromGlass
         SequentiallyFromPanel
         SequentiallyFromGlass
+        FromPanelAndBeadingDetail
     End Enum
 
 #End Region

@@ -1,5 +1,4 @@
 Imports System
-Imports System.String
 Imports System.Text
 Imports System.Collections
 Imports System.Data

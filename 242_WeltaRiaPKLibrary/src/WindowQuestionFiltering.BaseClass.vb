@@ -215,7 +215,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                         CustomExtStickingArchitectDetailApprovedBy.Visible = True
                         ' The approver field is locked so the stamp can only come from this code.
                         CustomExtStickingArchitectDetailApprovedBy.Locked = True
-                        CustomExtStickingArchitectDetailApprovedBy.CommonLocked = PK.PK_CommonLockSetting.Locked
+                        CustomExtStickingArchitectDetailApprovedBy.CommonLocked = CommonLock.Locked
                         ' Only an empty field is stamped, so running the filter again after
                         ' approval keeps the first user and time.
                         If wentBefore = "" Then CustomExtStickingArchitectDetailApprovedBy.CurrentStringValue = CSSharedFunctions.CustomString("ReturnUserTimeStamp", SourceWindow.ParentCommon, SourceWindow)
@@ -223,7 +223,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                         ' Internal users may edit the approval comments, while other users get
                         ' them locked further down.
                         CustExtStickingArchitectDetailAppvlComments.Locked = False
-                        CustExtStickingArchitectDetailAppvlComments.CommonLocked = PK.PK_CommonLockSetting.Unlocked
+                        CustExtStickingArchitectDetailAppvlComments.CommonLocked = CommonLock.Unlocked
                         ' The add-on questions appear only for an approved custom detail and only
                         ' to internal users.
                         CustomExtStickingArchitectDetailListAddon.Visible = True
@@ -240,11 +240,11 @@ Partial Public Class WindowQuestionFiltering_Unit
                 If CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Custom Ext Sticking Architectural Detail Approval", False) = "Yes" Then
                     CustomExtStickingArchitectDetailApprovedBy.Visible = True
                     CustomExtStickingArchitectDetailApprovedBy.Locked = True
-                    CustomExtStickingArchitectDetailApprovedBy.CommonLocked = PK.PK_CommonLockSetting.Locked
+                    CustomExtStickingArchitectDetailApprovedBy.CommonLocked = CommonLock.Locked
                     CustExtStickingArchitectDetailAppvlComments.Visible = True
                     ' Comments are read-only here, unlike the internal branch.
                     CustExtStickingArchitectDetailAppvlComments.Locked = True
-                    CustExtStickingArchitectDetailAppvlComments.CommonLocked = PK.PK_CommonLockSetting.Locked
+                    CustExtStickingArchitectDetailAppvlComments.CommonLocked = CommonLock.Locked
                 End If
             End If
         End If
@@ -281,11 +281,11 @@ Partial Public Class WindowQuestionFiltering_Unit
                     If currentQuestionBackEndValue = "Yes" Then
                         CustomGlazingBeadArchitectDetailApprovedBy.Visible = True
                         CustomGlazingBeadArchitectDetailApprovedBy.Locked = True
-                        CustomGlazingBeadArchitectDetailApprovedBy.CommonLocked = PK.PK_CommonLockSetting.Locked
+                        CustomGlazingBeadArchitectDetailApprovedBy.CommonLocked = CommonLock.Locked
                         If wentBefore = "" Then CustomGlazingBeadArchitectDetailApprovedBy.CurrentStringValue = CSSharedFunctions.CustomString("ReturnUserTimeStamp", SourceWindow.ParentCommon, SourceWindow)
                         CustGlazingBeadArchitectDetailAppvlComments.Visible = True
                         CustGlazingBeadArchitectDetailAppvlComments.Locked = False
-                        CustGlazingBeadArchitectDetailAppvlComments.CommonLocked = PK.PK_CommonLockSetting.Unlocked
+                        CustGlazingBeadArchitectDetailAppvlComments.CommonLocked = CommonLock.Unlocked
                         CustomGlazingBeadArchitectDetailListAddon.Visible = True
                         CustGlazBeadArchitDetailShipSetListAddon.Visible = True
                     ElseIf currentQuestionBackEndValue = "No" Then
@@ -296,10 +296,10 @@ Partial Public Class WindowQuestionFiltering_Unit
                 If CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Custom Glazing Bead Architectural Detail Approval", False) = "Yes" Then
                     CustomGlazingBeadArchitectDetailApprovedBy.Visible = True
                     CustomGlazingBeadArchitectDetailApprovedBy.Locked = True
-                    CustomGlazingBeadArchitectDetailApprovedBy.CommonLocked = PK.PK_CommonLockSetting.Locked
+                    CustomGlazingBeadArchitectDetailApprovedBy.CommonLocked = CommonLock.Locked
                     CustGlazingBeadArchitectDetailAppvlComments.Visible = True
                     CustGlazingBeadArchitectDetailAppvlComments.Locked = True
-                    CustGlazingBeadArchitectDetailAppvlComments.CommonLocked = PK.PK_CommonLockSetting.Locked
+                    CustGlazingBeadArchitectDetailAppvlComments.CommonLocked = CommonLock.Locked
                 End If
             End If
         End If
@@ -335,11 +335,11 @@ Partial Public Class WindowQuestionFiltering_Unit
                     If currentQuestionBackEndValue = "Yes" Then
                         CustomIntStopsArchitecturalDetailApprovedBy.Visible = True
                         CustomIntStopsArchitecturalDetailApprovedBy.Locked = True
-                        CustomIntStopsArchitecturalDetailApprovedBy.CommonLocked = PK.PK_CommonLockSetting.Locked
+                        CustomIntStopsArchitecturalDetailApprovedBy.CommonLocked = CommonLock.Locked
                         If wentBefore = "" Then CustomIntStopsArchitecturalDetailApprovedBy.CurrentStringValue = CSSharedFunctions.CustomString("ReturnUserTimeStamp", SourceWindow.ParentCommon, SourceWindow)
                         CustIntStopsArchitectDetailApprovalComments.Visible = True
                         CustIntStopsArchitectDetailApprovalComments.Locked = False
-                        CustIntStopsArchitectDetailApprovalComments.CommonLocked = PK.PK_CommonLockSetting.Unlocked
+                        CustIntStopsArchitectDetailApprovalComments.CommonLocked = CommonLock.Unlocked
                         CustInteriorStopsArchitectDetailListAddon.Visible = True
                         CustIntStopArchitectDetailShipSetListAddon.Visible = True
                     ElseIf currentQuestionBackEndValue = "No" Then
@@ -350,10 +350,10 @@ Partial Public Class WindowQuestionFiltering_Unit
                 If CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Custom Int Stops Architectural Detail Approval", False) = "Yes" Then
                     CustomIntStopsArchitecturalDetailApprovedBy.Visible = True
                     CustomIntStopsArchitecturalDetailApprovedBy.Locked = True
-                    CustomIntStopsArchitecturalDetailApprovedBy.CommonLocked = PK.PK_CommonLockSetting.Locked
+                    CustomIntStopsArchitecturalDetailApprovedBy.CommonLocked = CommonLock.Locked
                     CustIntStopsArchitectDetailApprovalComments.Visible = True
                     CustIntStopsArchitectDetailApprovalComments.Locked = True
-                    CustIntStopsArchitectDetailApprovalComments.CommonLocked = PK.PK_CommonLockSetting.Locked
+                    CustIntStopsArchitectDetailApprovalComments.CommonLocked = CommonLock.Locked
                 End If
             End If
         End If
@@ -389,11 +389,11 @@ Partial Public Class WindowQuestionFiltering_Unit
                     If currentQuestionBackEndValue = "Yes" Then
                         CustomIntMullArchitecturalDetailApprovedBy.Visible = True
                         CustomIntMullArchitecturalDetailApprovedBy.Locked = True
-                        CustomIntMullArchitecturalDetailApprovedBy.CommonLocked = PK.PK_CommonLockSetting.Locked
+                        CustomIntMullArchitecturalDetailApprovedBy.CommonLocked = CommonLock.Locked
                         If wentBefore = "" Then CustomIntMullArchitecturalDetailApprovedBy.CurrentStringValue = CSSharedFunctions.CustomString("ReturnUserTimeStamp", SourceWindow.ParentCommon, SourceWindow)
                         CustIntMullArchitectDetailApprovalComments.Visible = True
                         CustIntMullArchitectDetailApprovalComments.Locked = False
-                        CustIntMullArchitectDetailApprovalComments.CommonLocked = PK.PK_CommonLockSetting.Unlocked
+                        CustIntMullArchitectDetailApprovalComments.CommonLocked = CommonLock.Unlocked
                         CustInteriorMullArchitectDetailListAddon.Visible = True
                         CustIntMullArchitectDetailShipSetListAddon.Visible = True
                     ElseIf currentQuestionBackEndValue = "No" Then
@@ -404,10 +404,10 @@ Partial Public Class WindowQuestionFiltering_Unit
                 If CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Custom Int Mull Architectural Detail Approval", False) = "Yes" Then
                     CustomIntMullArchitecturalDetailApprovedBy.Visible = True
                     CustomIntMullArchitecturalDetailApprovedBy.Locked = True
-                    CustomIntMullArchitecturalDetailApprovedBy.CommonLocked = PK.PK_CommonLockSetting.Locked
+                    CustomIntMullArchitecturalDetailApprovedBy.CommonLocked = CommonLock.Locked
                     CustIntMullArchitectDetailApprovalComments.Visible = True
                     CustIntMullArchitectDetailApprovalComments.Locked = True
-                    CustIntMullArchitectDetailApprovalComments.CommonLocked = PK.PK_CommonLockSetting.Locked
+                    CustIntMullArchitectDetailApprovalComments.CommonLocked = CommonLock.Locked
                 End If
             End If
         End If

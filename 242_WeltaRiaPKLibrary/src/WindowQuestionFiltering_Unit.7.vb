@@ -2,7 +2,7 @@ Imports System.Text.RegularExpressions
 Imports WeltaRia.PKLibrary.CommonConstants
 Imports WeltaRia.CommonWindowInit
 Imports WeltaRia.InventoryFilterGeneration
-Imports WeltaRia.MullHelpers
+Imports WeltaRia.PKLibrary.MullHelpers
 Imports WeltaRia.DataStore
 Imports WeltaRia.CalcService
 Imports System.Data.OleDb

@@ -8,7 +8,7 @@ Imports ZALDETIA.UIInterface
 Imports ZALDETIA.PricingInterface
 Imports ZALDETIA.CommonInterface
 Imports WeltaRia.VSACommon
-Imports SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 
 Partial Public Class TaldaNix_2021
     Inherits VSAPKLibrary

@@ -57,8 +57,8 @@ Partial Public Class Pricing_RH_2021
         sngOSMH = CustomValue("ReturnScreenOSMH", oCommon, oWindow)
 
 
-        strScreenOperation = GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Screen Operation")
-        strScreenFinishColor = GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Screen Color")
+        strScreenOperation = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Screen Operation")
+        strScreenFinishColor = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Screen Color")
 
         strScreenType = CustomString("ReturnPleatedRetractableSlidingScreenType", oWindow.ParentCommon, oWindow)
 

@@ -2,7 +2,7 @@ Imports System.Math
 Imports System.Collections.Generic, System.Text.RegularExpressions
 Imports ZALDETIA.BaseProductType
 Imports TormeVex
-Imports SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 Imports WeltaRia
 Imports WeltaRia.BuildQuestion
 

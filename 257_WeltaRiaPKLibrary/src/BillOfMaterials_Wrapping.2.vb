@@ -59,38 +59,38 @@ Partial Public Class BillOfMaterials_Wrapping
         questionCode = "Casing-Jambs-Trim"
         ' All of these answers are read from the parent wrapping under "Casing-Jambs-Trim".
         ' The checks below compare them as literal strings.
-        ecType = GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Exterior Casing/Accessories")
+        ecType = CommonConstants.GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Exterior Casing/Accessories")
         myWrapping = common.Windows(0).ParentWrapping
         questionCode = "Casing-Jambs-Trim"
-        ecAllFourSides = GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Casing All 4 Sides")
+        ecAllFourSides = CommonConstants.GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Casing All 4 Sides")
         myWrapping = common.Windows(0).ParentWrapping
         questionCode = "Casing-Jambs-Trim"
-        ecApply = GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Apply Exterior Casing/Accessories")
+        ecApply = CommonConstants.GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Apply Exterior Casing/Accessories")
         myWrapping = common.Windows(0).ParentWrapping
         questionCode = "Casing-Jambs-Trim"
-        ecHype = GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Extended Horns")
+        ecHype = CommonConstants.GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Extended Horns")
         myWrapping = common.Windows(0).ParentWrapping
         questionCode = "Casing-Jambs-Trim"
-        ecHypeCustSize = GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Custom Extended Horns Size")
+        ecHypeCustSize = CommonConstants.GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Custom Extended Horns Size")
         myWrapping = common.Windows(0).ParentWrapping
         questionCode = "Casing-Jambs-Trim"
-        ecSill = GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Sill Nosing")
+        ecSill = CommonConstants.GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Sill Nosing")
         myWrapping = common.Windows(0).ParentWrapping
         questionCode = "Casing-Jambs-Trim"
-        ecInstallPrep = GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Installation Prep")
+        ecInstallPrep = CommonConstants.GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Installation Prep")
         myWrapping = common.Windows(0).ParentWrapping
         questionCode = "Casing-Jambs-Trim"
-        ecFinishing = GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Prep for Installation")
+        ecFinishing = CommonConstants.GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Prep for Installation")
         ecCasingText = ""
         ecExtColor = ""
-        ecExterior = GetQuestionCurrentBackEndValue(common.Windows(0), "Species-Finish-Color", "Exterior Color")
+        ecExterior = CommonConstants.GetQuestionCurrentBackEndValue(common.Windows(0), "Species-Finish-Color", "Exterior Color")
         ecAssembly = common.Windows(0).SeriesName.ToString
-        ecExtCoating = GetQuestionCurrentBackEndValue(common.Windows(0), "Species-Finish-Color", "Exterior Coating")
-        ecExtCoatingColor = GetQuestionCurrentBackEndValue(common.Windows(0), "Species-Finish-Color", "Exterior Coating Color")
+        ecExtCoating = CommonConstants.GetQuestionCurrentBackEndValue(common.Windows(0), "Species-Finish-Color", "Exterior Coating")
+        ecExtCoatingColor = CommonConstants.GetQuestionCurrentBackEndValue(common.Windows(0), "Species-Finish-Color", "Exterior Coating Color")
         ' When coating is on but no coating color was given, the casing/accessories coating
         ' color answer is used instead.
         If ecExtCoating = "Yes" And ecExtCoatingColor = "" Then
-            ecExtCoatingColor = GetQuestionCurrentBackEndValue(common.Windows(0), "Species-Finish-Color", "Exterior Coating Casing/Accessories Color")
+            ecExtCoatingColor = CommonConstants.GetQuestionCurrentBackEndValue(common.Windows(0), "Species-Finish-Color", "Exterior Coating Casing/Accessories Color")
         End If
         Dim ecExteriorDesc As String
         Dim ecExteriorColor As String
@@ -450,7 +450,7 @@ Partial Public Class BillOfMaterials_Wrapping
                         ElseIf ecHype = "Custom" Then
                             myWrapping = common.Windows(0).ParentWrapping
                             questionCode = "Casing-Jambs-Trim"
-                            tempHornOffsetString = GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Custom Extended Horns Size")
+                            tempHornOffsetString = CommonConstants.GetQuestionCurrentBackEndValue(myWrapping, questionCode, "Custom Extended Horns Size")
                             customHornSize = CSng(Frac2Num(tempHornOffsetString))
                             tempHornOffset = tempHornOffset + (customHornSize * 2)
                         End If

@@ -6,7 +6,7 @@ Imports ZALDETIA.Components.Utils
 Imports ZALDETIA.Components.XmlMgt
 Imports ZALDETIA.ComponentLibraries
 Imports WeltaRia.PKLibrary.CSSharedFunctions
-Imports CommonConstants
+Imports WeltaRia.PKLibrary.CommonConstants
 Partial Public Class BillOfMaterials_Wrapping
 	Inherits VSAPKLibrary
 

@@ -4,7 +4,7 @@ Option Strict Off
 Imports VB = Microsoft.VisualBasic
 Imports System
 Imports WeltaRia.PKLibrary.CommonConstants
-Imports WeltaRia.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 Imports TormeVex.PKComponentsSettings
 Imports TormeVex
 Imports System.Data.SqlClient

@@ -10,7 +10,7 @@ Imports ZALDETIA.PK.CW
 Imports ZALDETIA.PK.DT
 Imports ZALDETIA.PK.TP
 Imports ZALDETIA.SharedLibrary
-Imports SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 Imports ZALDETIA.WindowClassLibrary
 Imports ZALDETIA.WindowClassLibrary.Accoya
 Imports ZALDETIA.WindowClassLibrary.CommonFunctions

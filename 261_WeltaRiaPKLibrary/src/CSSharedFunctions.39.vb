@@ -16,7 +16,7 @@ Imports WeltaRia.Data
 Imports WeltaRia.Graphics
 Imports WeltaRia.PKLibrary.CommonConstants
 Imports WeltaRia.PKLibrary.SharedLibrary
-Imports WeltaRia.SharedLibrary.CalcComLengthHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.CalcComLengthHelpers
 
 Partial Public Class CSSharedFunctions
     Inherits VSAPKLibrary

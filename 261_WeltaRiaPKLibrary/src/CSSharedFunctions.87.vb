@@ -160,10 +160,10 @@ Partial Public Class CSSharedFunctions
                     ElseIf RightMulls.Count > 0 And LeftMulls.Count > 0 Then
                         LocationId = "Center Left"
                         ' This is an exact float comparison: for Center Right, the unit right
-                        ' of the first right mull must end exactly at FlankGap. The cast
-                        ' requires RightWindows to be a List(Of IMulled) with at least one
+                        ' of the first right mull must end exactly at FlankGap. The lookup
+                        ' requires RightWindows to hold at least one
                         ' entry.
-                        Dim SecondToEndCenterEnd As Single = CType(RightMulls(0).RightWindows, System.Collections.Generic.List(Of WeltaRia.IMulled))(0).EndX
+                        Dim SecondToEndCenterEnd As Single = RightMulls(0).RightWindows(0).EndX
                         If SecondToEndCenterEnd = FlankGap Then
                             LocationId = "Center Right"
                         End If
@@ -175,8 +175,8 @@ Partial Public Class CSSharedFunctions
                         LocationId = "Right Flank"
                     ElseIf RightMulls.Count > 0 And LeftMulls.Count > 0 Then
                         LocationId = "Center Left"
-                        Dim SecondToEndCenterEnd As Single = CType(RightMulls(0).RightWindows, System.Collections.Generic.List(Of WeltaRia.IMulled))(0).EndX
-                        Dim ThirdToStartCenterStart As Single = CType(LeftMulls(0).LeftWindows, System.Collections.Generic.List(Of WeltaRia.IMulled))(0).StartX
+                        Dim SecondToEndCenterEnd As Single = RightMulls(0).RightWindows(0).EndX
+                        Dim ThirdToStartCenterStart As Single = LeftMulls(0).LeftWindows(0).StartX
                         ' Center Right is tested first and wins when the left-side test would
                         ' also match. A left neighbour starting at 0 gives Center Left.
                         If SecondToEndCenterEnd = FlankGap Then

@@ -253,7 +253,7 @@ Partial Public Class CSSharedFunctions
     End Function
 
     '------- Lumber ---------
-    Public Shared Function BOM_GetFieldsFromItemMasters(ByVal oLibrary As WeltaRia.AVSALibrary, ByVal code As String, ByVal fields() As String) As DataTable
+    Public Shared Function BOM_GetFieldsFromItemMasters(ByVal oLibrary As WeltaRia.AVSALibrary, ByVal code As String, ByVal ParamArray fields() As String) As DataTable
         Try
             Dim sb As New StringBuilder
             sb.Append(" SELECT * FROM Milenix_ItemMasters WHERE")

@@ -293,7 +293,7 @@ Partial Public Class BillOfMaterials
     Private Function GetMTOKittingDestinationDescriptionCategory(ByVal oWindow As WeltaRia.AWindow, ByVal oAssembly As CommonLibrary.MultilevelBom, ByVal strProductionLine As String) As String
 
         Dim strCategoryText As String = strProductionLine.ToUpper
-        Dim strType As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True)
+        Dim strType As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True)
         Dim strProduct As String = CustomString("ReturnWindowProductName", Nothing, oWindow)
 
         Select Case strProductionLine
@@ -547,7 +547,7 @@ Partial Public Class BillOfMaterials
                     If Not drProfile Is Nothing Then
                         strAttr1 = CStr(drProfile("Attr2"))
                         If strAttr1.Contains("Sill") Or strAttr1.Contains("ADA-compliant") Or strAttr1.Contains("Oak") Then
-                            Dim strSillCode As String = GetQuestionCurrentBackEndValue(oWindow.ParentWrapping, "Casing-Jambs-Trim", "Door Sill", True)
+                            Dim strSillCode As String = CommonConstants.GetQuestionCurrentBackEndValue(oWindow.ParentWrapping, "Casing-Jambs-Trim", "Door Sill", True)
                             If strSillCode.Length > 2 And strAttr1.Contains(strSillCode) Then
                                 ' FOUND AN OPERATOR SELECTION
                                 strTenonDrawing = CStr(drProfile("AttrValue"))

@@ -79,6 +79,12 @@ namespace TormeVex
             return rounded * tolerance;
         }
 
+        /// <summary>Round for single values, as the libraries that hold sizes in singles call it.</summary>
+        public static float Round(float value, float tolerance, RoundDirection direction)
+        {
+            return (float)Round((double)value, tolerance, direction);
+        }
+
         /// <summary>1 for the directions that round up, -1 for those that round down, 0 for nearest.</summary>
         private static int Towards(RoundDirection direction)
         {

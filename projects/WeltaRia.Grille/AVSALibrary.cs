@@ -17,6 +17,18 @@ namespace WeltaRia
 
         public abstract object RunPKLibraryClassFunction(int LibraryID, string ClassName, string FunctionName, params object[] Parameters);
 
+        /// <summary>Runs a function of a class of the PK library named as its file is (PK&lt;ID&gt;, or the ID alone).</summary>
+        public virtual object RunPKLibraryClassFunction(string PKLibraryName, string ClassName, string FunctionName, params object[] Parameters)
+        {
+            int libraryID;
+            string digits = (PKLibraryName ?? string.Empty).Trim();
+            if (digits.StartsWith("PK", StringComparison.OrdinalIgnoreCase))
+                digits = digits.Substring(2);
+            if (!int.TryParse(digits, out libraryID))
+                throw new ArgumentException("No PK library is named " + PKLibraryName, "PKLibraryName");
+            return RunPKLibraryClassFunction(libraryID, ClassName, FunctionName, Parameters);
+        }
+
         public TormeVex.Quotation.clsQuotation Quote { get; set; }
 
         public bool InSunRoomConfigurator { get; set; }

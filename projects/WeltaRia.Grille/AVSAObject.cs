@@ -107,6 +107,12 @@ namespace WeltaRia
             return DataAccess.LookupAttribute(Attr1, Attr2, Attr3, Group);
         }
 
+        /// <summary>The attribute row value of a numbered attribute group.</summary>
+        public string LookupAttribute(int Group, string Attr1, string Attr2, string Attr3)
+        {
+            return LookupAttribute(Group.ToString(), Attr1, Attr2, Attr3);
+        }
+
         public int GetLeadTimeCodeValue(string LeadTimeCode)
         {
             return DataAccess.GetLeadTimeCodeValue(LeadTimeCode);

@@ -31,6 +31,12 @@ namespace WeltaRia
             return rounded * Tolerance;
         }
 
+        /// <summary>The value rounded to the nearest multiple of tolerance.</summary>
+        public double Round(double Value, double Tolerance)
+        {
+            return Round(Value, Tolerance, RoundingDirections.Nearest);
+        }
+
         /// <summary>The value to that many decimals (as Math.Round, which a PK class's Round hides).</summary>
         public double Round(double Value, int Decimals = 0)
         {

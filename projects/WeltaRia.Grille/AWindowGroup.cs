@@ -25,7 +25,8 @@ namespace WeltaRia
         {
             List<AWindow> windows = new List<AWindow>();
             foreach (AWindowset windowset in WindowSets)
-                windows.AddRange(windowset.Windows);
+                foreach (AWindow window in windowset.Windows)
+                    windows.Add(window);
             return windows;
         }
 

@@ -12,7 +12,7 @@ namespace WeltaRia
     {
         public int WSID { get; set; }
 
-        public List<AWindow> Windows { get; } = new List<AWindow>();
+        public WindowList Windows { get; } = new WindowList();
 
         public List<AVSAWrapping> ParentWrapping { get; } = new List<AVSAWrapping>();
 

@@ -45,6 +45,13 @@ namespace WeltaRia
             return dimension == null ? 0f : dimension.Value;
         }
 
+        /// <summary>The value of the dimension of that name; DefaultValue when there is none.</summary>
+        public float GetDimensionValue(string BackendName, double DefaultValue)
+        {
+            Dimension dimension = this[BackendName];
+            return dimension == null ? (float)DefaultValue : dimension.Value;
+        }
+
         /// <summary>Sets the value of the dimension of that name, when there is one.</summary>
         public void SetDimensionValue(string BackendName, float Value)
         {

@@ -54,5 +54,21 @@ namespace WeltaRia.Data
 
         /// <summary>The days of a lead time code.</summary>
         int GetLeadTimeCodeValue(string LeadTimeCode);
+
+        /// <summary>The attribute rows of a group with those two keys, by their third key.</summary>
+        System.Collections.Generic.IDictionary<string, string> LookupAttributesByAttr1And2(string Attr1, string Attr2, int GroupID);
+
+        /// <summary>The translation of a row of a translated table; the key when it has none.</summary>
+        string TranslateMessage(string keyColumnValue, TranslationTables translationTable);
+        string TranslateMessage(string defaultValue, string keyColumnValue, TranslationTables translationTable, string toTranslateColumnName);
+
+        /// <summary>The translation of a standard PK message; defaultValue when it has none.</summary>
+        string GetStandardPKMessageTranslation(int messageId, string defaultValue);
+
+        /// <summary>The folder the PK data is kept in.</summary>
+        string WorkingPath { get; }
+
+        /// <summary>The drawing offsets of a product combination, with the generic rows of series 0.</summary>
+        DrawingOffsetList GetDrawingOffsets(int SeriesID, ProductTypes PType, WindowTypes Shape, ProductTypes BasePType, ProductConfigurations PConf);
     }
 }

@@ -9,6 +9,10 @@ namespace WeltaRia
         public float EndX { get; set; }
         public float EndY { get; set; }
 
+        public LineSegment()
+        {
+        }
+
         public LineSegment(float StartX, float StartY, float EndX, float EndY)
         {
             this.StartX = StartX;

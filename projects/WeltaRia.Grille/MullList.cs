@@ -9,6 +9,10 @@ namespace WeltaRia
         {
         }
 
+        public MullList(IEnumerable<Mull> Mulls) : base(Mulls)
+        {
+        }
+
         public MullList()
         {
         }

@@ -11,6 +11,10 @@ namespace WeltaRia
         public float StartAngle { get; set; }
         public float EndAngle { get; set; }
 
+        public RadiusSegment()
+        {
+        }
+
         public RadiusSegment(float Radius, float CenterX, float CenterY, float StartAngle, float EndAngle)
         {
             this.Radius = Radius;

@@ -1,16 +1,28 @@
+using System.Collections;
 using System.Collections.Generic;
 
 namespace WeltaRia
 {
-    /// <summary>A list of windows: the windows a rule or filter looks at, a window's sub-units.</summary>
-    public class WindowList : List<AWindow>
+    /// <summary>
+    /// A list of windows: the windows of a window set or a rule, a window's sub-units. The rules
+    /// read it as the ArrayList it is, and index it as windows.
+    /// </summary>
+    public class WindowList : ArrayList
     {
         public WindowList()
         {
         }
 
-        public WindowList(IEnumerable<AWindow> Windows) : base(Windows)
+        public WindowList(IEnumerable<AWindow> Windows)
         {
+            foreach (AWindow window in Windows)
+                Add(window);
+        }
+
+        public new AWindow this[int index]
+        {
+            get { return (AWindow)base[index]; }
+            set { base[index] = value; }
         }
     }
 }

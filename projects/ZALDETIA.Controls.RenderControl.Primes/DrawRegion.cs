@@ -5,7 +5,7 @@ using System.Drawing;
 namespace ZALDETIA.Controls.RenderControl.Primes
 {
     /// <summary>
-    /// A closed outline made of lines and arcs, filled as Fill says. A region arc starts at
+    /// A closed outline made of lines and arcs, filled as FillPrime says, in the Fill color. A region arc starts at
     /// StartAngle and sweeps EndAngle degrees clockwise on screen (y down), as a Graphics arc.
     /// </summary>
     public class DrawRegion : ADrawItems
@@ -46,7 +46,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         }
 
         public ArrayList RegionItems = new ArrayList();
-        public PrimeFill Fill;
+        public Color Fill;
         public int LineStyle;
 
         public DrawRegion()
@@ -55,7 +55,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
 
         public DrawRegion(PrimeFill Fill)
         {
-            this.Fill = Fill;
+            FillPrime = Fill;
         }
 
         public void AddLine(float X1, float Y1, float X2, float Y2)
@@ -102,9 +102,9 @@ namespace ZALDETIA.Controls.RenderControl.Primes
             return bounds;
         }
 
-        /// <summary>The region's outline color, its fill (Fill), and the image it is filled with.</summary>
+        /// <summary>The region's outline color, its fill color (Fill) and style (FillPrime), and the image it is filled with.</summary>
         public Color LineColor;
-        public PrimeFill FillPrime { get { return Fill; } set { Fill = value; } }
+        public PrimeFill FillPrime;
         public string ImagePath;
 
         public void SetImage(string Path)

@@ -15,6 +15,18 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     {
         private const float EndTolerance = 0.0001f;
 
+        /// <summary>The outer pieces of all layers of the containers (GetOuterPrimes with no layer filter).</summary>
+        public static ArrayList GetOuterPrimes(ArrayList PrimeContainers, bool TryCombinePrimes, bool SortClockWise, float SortTolerance, float LoopTolerance)
+        {
+            return GetOuterPrimes(PrimeContainers, null, TryCombinePrimes, SortClockWise, SortTolerance, LoopTolerance);
+        }
+
+        /// <summary>As above, with one tolerance for sorting and for closing loops.</summary>
+        public static ArrayList GetOuterPrimes(ArrayList PrimeContainers, bool TryCombinePrimes, bool SortClockWise, float Tolerance)
+        {
+            return GetOuterPrimes(PrimeContainers, null, TryCombinePrimes, SortClockWise, Tolerance, Tolerance);
+        }
+
         public static double ConvertDegreesToRadians(double Degrees)
         {
             return Degrees * Math.PI / 180;

@@ -103,6 +103,32 @@ Public Class WindowGroupTests
             Return 0
         End Function
 
+        Public Function LookupAttributesByAttr1And2(ByVal Attr1 As String, ByVal Attr2 As String, ByVal GroupID As Integer) As System.Collections.Generic.IDictionary(Of String, String) Implements WeltaRia.Data.IDataAccess.LookupAttributesByAttr1And2
+            Return New System.Collections.Generic.Dictionary(Of String, String)()
+        End Function
+
+        Public Function TranslateMessage(ByVal keyColumnValue As String, ByVal translationTable As WeltaRia.TranslationTables) As String Implements WeltaRia.Data.IDataAccess.TranslateMessage
+            Return keyColumnValue
+        End Function
+
+        Public Function TranslateMessage(ByVal defaultValue As String, ByVal keyColumnValue As String, ByVal translationTable As WeltaRia.TranslationTables, ByVal toTranslateColumnName As String) As String Implements WeltaRia.Data.IDataAccess.TranslateMessage
+            Return defaultValue
+        End Function
+
+        Public Function GetStandardPKMessageTranslation(ByVal messageId As Integer, ByVal defaultValue As String) As String Implements WeltaRia.Data.IDataAccess.GetStandardPKMessageTranslation
+            Return defaultValue
+        End Function
+
+        Public ReadOnly Property WorkingPath As String Implements WeltaRia.Data.IDataAccess.WorkingPath
+            Get
+                Return ""
+            End Get
+        End Property
+
+        Public Function GetDrawingOffsets(ByVal SeriesID As Integer, ByVal PType As WeltaRia.ProductTypes, ByVal Shape As WeltaRia.WindowTypes, ByVal BasePType As WeltaRia.ProductTypes, ByVal PConf As WeltaRia.ProductConfigurations) As WeltaRia.DrawingOffsetList Implements WeltaRia.Data.IDataAccess.GetDrawingOffsets
+            Return New WeltaRia.DrawingOffsetList()
+        End Function
+
         Public Function GetSGDimension(ByRef type As String) As Double Implements WeltaRia.Data.IDataAccess.GetSGDimension
             Return 0
         End Function

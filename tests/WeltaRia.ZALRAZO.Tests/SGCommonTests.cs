@@ -39,6 +39,12 @@ namespace WeltaRia.ZALRAZO.Tests
             public string LookupDimAttr(string Code, string Group, float Width, float Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode) { return ""; }
             public string LookupAttribute(string Attr1, string Attr2, string Attr3, string Group) { return ""; }
             public int GetLeadTimeCodeValue(string LeadTimeCode) { return 0; }
+            public IDictionary<string, string> LookupAttributesByAttr1And2(string Attr1, string Attr2, int GroupID) { return new Dictionary<string, string>(); }
+            public string TranslateMessage(string keyColumnValue, TranslationTables translationTable) { return keyColumnValue; }
+            public string TranslateMessage(string defaultValue, string keyColumnValue, TranslationTables translationTable, string toTranslateColumnName) { return defaultValue; }
+            public string GetStandardPKMessageTranslation(int messageId, string defaultValue) { return defaultValue; }
+            public string WorkingPath { get { return ""; } }
+            public DrawingOffsetList GetDrawingOffsets(int SeriesID, ProductTypes PType, WindowTypes Shape, ProductTypes BasePType, ProductConfigurations PConf) { return new DrawingOffsetList(); }
             public double GetSGDimension(ref string type)
             {
                 if (type != "TotalThickness")

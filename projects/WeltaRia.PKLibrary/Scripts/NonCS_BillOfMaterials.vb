@@ -66,19 +66,50 @@ Public MustInherit Class NonCS_BillOfMaterials
     Public MustOverride Function CSWrappingAssemblyPartFiltering(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As Boolean
     Public MustOverride Function CSWrappingAssemblyPartInstructionFiltering(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer, ByVal InstructionID As Integer) As Boolean
     Public MustOverride Function CSWrappingAssemblyRoutingCodeFiltering(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal RoutingCodeID As Integer) As Boolean
-    Public MustOverride Function GetInstructionValue(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal InstructionID As Integer) As String
-    Public MustOverride Function GetInstructionValue(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal InstructionID As Integer) As String
-    Public MustOverride Function GetInstructionValue(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal InstructionID As Integer) As String
-    Public MustOverride Function GetPartIDValue(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
-    Public MustOverride Function GetPartIDValue(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
-    Public MustOverride Function GetPartIDValue(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
-    Public MustOverride Function GetPartInstructionValue(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer, ByVal InstructionID As Integer) As String
-    Public MustOverride Function GetPartInstructionValue(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer, ByVal InstructionID As Integer) As String
-    Public MustOverride Function GetPartInstructionValue(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer, ByVal InstructionID As Integer) As String
-    Public MustOverride Function GetPartValue(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
-    Public MustOverride Function GetPartValue(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
-    Public MustOverride Function GetPartValue(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
-    Public MustOverride Function GetPartWarehouseLocationValue(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
-    Public MustOverride Function GetPartWarehouseLocationValue(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
-    Public MustOverride Function GetPartWarehouseLocationValue(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+    ' The script's own text of a BOM value; the base has none, and the generated scripts pass it on.
+    Public Overridable Function GetInstructionValue(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal InstructionID As Integer) As String
+        Return String.Empty
+    End Function
+    Public Overridable Function GetInstructionValue(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal InstructionID As Integer) As String
+        Return String.Empty
+    End Function
+    Public Overridable Function GetInstructionValue(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal InstructionID As Integer) As String
+        Return String.Empty
+    End Function
+    Public Overridable Function GetPartIDValue(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+        Return String.Empty
+    End Function
+    Public Overridable Function GetPartIDValue(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+        Return String.Empty
+    End Function
+    Public Overridable Function GetPartIDValue(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+        Return String.Empty
+    End Function
+    Public Overridable Function GetPartInstructionValue(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer, ByVal InstructionID As Integer) As String
+        Return String.Empty
+    End Function
+    Public Overridable Function GetPartInstructionValue(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer, ByVal InstructionID As Integer) As String
+        Return String.Empty
+    End Function
+    Public Overridable Function GetPartInstructionValue(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer, ByVal InstructionID As Integer) As String
+        Return String.Empty
+    End Function
+    Public Overridable Function GetPartValue(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+        Return String.Empty
+    End Function
+    Public Overridable Function GetPartValue(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+        Return String.Empty
+    End Function
+    Public Overridable Function GetPartValue(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+        Return String.Empty
+    End Function
+    Public Overridable Function GetPartWarehouseLocationValue(ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+        Return String.Empty
+    End Function
+    Public Overridable Function GetPartWarehouseLocationValue(ByVal SourceMull As WeltaRia.Mull, ByVal SourceCommon As WeltaRia.AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+        Return String.Empty
+    End Function
+    Public Overridable Function GetPartWarehouseLocationValue(ByVal SourceWindow As WeltaRia.AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
+        Return String.Empty
+    End Function
 End Class

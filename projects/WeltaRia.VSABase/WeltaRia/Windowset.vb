@@ -5,6 +5,14 @@ Namespace Global.WeltaRia
     Public Class Windowset
         Inherits AWindowset
 
+        Public Sub New()
+        End Sub
+
+        ''' <summary>A window set that looks its values up through that data access.</summary>
+        Public Sub New(ByVal DataAccess As WeltaRia.Data.IDataAccess)
+            Me.DataAccess = DataAccess
+        End Sub
+
     End Class
 
 End Namespace

@@ -1,0 +1,28 @@
+Partial Public Class SharedLibrary
+
+    Partial Public Class MathHelpers
+
+        ''' <summary>The value rounded to the closest whole number, as the pricing scripts call Round with no tolerance.</summary>
+        Public Shared Function Round(ByVal SourceValue As Double) As Double
+            Return Round(SourceValue, 1, GeneralMath.RoundDirection.Closest)
+        End Function
+
+    End Class
+
+End Class
+
+Partial Public Class SharedLibrary
+
+    Partial Public Class CalcComLengthHelpers
+
+        ''' <summary>
+        ''' The component segments of the windows, as the three-argument form; UseImprovedADPLogic
+        ''' builds them from the ADPs (the form CSSharedFunctions' ADP workaround compares with the default).
+        ''' </summary>
+        Public Shared Function GetConfigurationsCompSegs(ByVal oWindows As WindowList, ByVal SortClockwise As Boolean, ByVal UseADPIfAvailable As Boolean, ByVal UseImprovedADPLogic As Boolean) As CompSegment()
+            Return GetConfigurationsCompSegs(oWindows, SortClockwise, UseADPIfAvailable OrElse UseImprovedADPLogic)
+        End Function
+
+    End Class
+
+End Class
