@@ -7,6 +7,8 @@ using System.Globalization;
 using System.Windows.Forms;
 using TormeVex;
 using ZALDETIA.ApplicationObject;
+using WeltaRia;
+using TranslationTables = WeltaRia.TranslationTables;
 
 namespace ZALDETIA.AdministrativeUI
 {
