@@ -16,7 +16,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
     ''' component and recurses until it gets back to OriginPoint. Each call returns its own
     ''' piece followed by everything the deeper calls found.
     ''' </summary>
-    Private Function GetComponentsFromOuterCalculationV2(SourceComponents As IComponent(), OriginPoint As PointD, LastPoint As PointD, LastComponent As IComponent, ReverseCompare As Boolean, AutoCorrectComponentDirections As Boolean, CurrentIteration As Integer) As IComponent()
+    Private Shared Function GetComponentsFromOuterCalculationV2(SourceComponents As IComponent(), OriginPoint As PointD, LastPoint As PointD, LastComponent As IComponent, ReverseCompare As Boolean, AutoCorrectComponentDirections As Boolean, CurrentIteration As Integer) As IComponent()
         Dim Result As New List(Of IComponent)
         Dim NextPoint As PointD = LastPoint
         Dim ConnectedComponents As New List(Of IComponent)
@@ -414,7 +414,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
     ''' AddReportingLayers is set, then adorners, then drawing details. The list is empty when
     ''' ValidForDrawing fails.
     ''' </summary>
-    Public Overridable Function DrawMeLayers(ByRef oALLayers As ArrayList) As ArrayList
+    Public Overridable Function DrawMeLayers(Optional ByRef oALLayers As ArrayList = Nothing) As ArrayList
         Dim Layers As New ArrayList
 
         If ValidForDrawing() Then

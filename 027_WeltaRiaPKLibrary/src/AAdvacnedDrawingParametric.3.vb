@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 Partial Public MustInherit Class AAdvacnedDrawingParametric
     Inherits WeltaRia.ASerializableADP
@@ -141,7 +141,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         End Get
     End Property
 
-    Public Overridable Property Components As List(Of IComponent)
+    Public Overridable Property Components As List(Of IComponent) Implements IAdvancedDrawingParametric.Components
         Get
             Return oComponents
         End Get
@@ -151,7 +151,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         End Set
     End Property
 
-    Public Overridable Property Shape As ExtendedShapes
+    Public Overridable Property Shape As ExtendedShapes Implements IAdvancedDrawingParametric.Shape
         Get
             Return oShape
         End Get

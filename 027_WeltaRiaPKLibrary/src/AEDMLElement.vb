@@ -198,7 +198,7 @@ Public MustInherit Class AEDMLElement
     ''' Own layers come from the base first, and each child's layers are appended after them.
     ''' The same oALLayers is passed to every child.
     ''' </summary>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
 
         'default implementation: if reduced model is set,
         'call DrawMeLayers for all children
@@ -224,7 +224,7 @@ Public MustInherit Class AEDMLElement
     ''' The base moves this element; with the reduced script each child is moved by the same
     ''' reference/destination pair.
     ''' </summary>
-    Public Overrides Sub Translate(ByVal ReferencePoint As CommonLibrary.PointD, ByVal DestinationPoint As CommonLibrary.PointD)
+    Public Overrides Sub Translate(ByVal ReferencePoint As PointD, ByVal DestinationPoint As PointD)
         MyBase.Translate(ReferencePoint, DestinationPoint)
 
         'default implementation: if reduced model is set,

@@ -92,7 +92,7 @@ Public Class SpecialConfigurationParametric
     ''' Own layers come first, then each child's layers in list order. The same layer list is
     ''' passed ByRef to every call.
     ''' </summary>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Dim ALReturn As New System.Collections.ArrayList
         ALReturn.AddRange(MyBase.DrawMeLayers(oALLayers))
         For Each ChildParametric As AAdvacnedDrawingParametric In Me.ChildParametrics
@@ -267,7 +267,7 @@ Public Class ContainerParametric
 #End Region
 
 #Region " Methods "
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Dim ALReturn As New System.Collections.ArrayList
         If Me.DrawContainer Then
             ALReturn.AddRange(MyBase.DrawMeLayers(oALLayers))
@@ -326,7 +326,7 @@ Public Class GeneralShapeParametric
         Me.Facing = SourceWindow.Facing
         Me.Width = SourceWindow.Width
         Me.Height = SourceWindow.Height
-        Me.Shape = SourceWindow.WindowType
+        Me.Shape = CType(SourceWindow.WindowType, ExtendedShapes)
         ' Frame dimension names are keyed by the window type. Head, short side and radius are
         ' copied only when the named dimension exists; otherwise their defaults stay.
         If Not IsNothing(SourceWindow.Dimensions.Item(WeltaRia.Dimension.ReservedDimensionNames.ApplyReservedDimensionName(SourceWindow.WindowType, WeltaRia.Dimension.ReservedDimensionTypes.FrameHead))) Then
@@ -348,7 +348,7 @@ Public Class GeneralShapeParametric
             Me.Width = SourceWindowset.Dimensions.GetDimensionValue(Dimension.ReservedDimensionNames.ApplyReservedDimensionName(SharedLibrary.GetTipToTipType(SourceWindowset), Dimension.ReservedDimensionTypes.TipToTipWidth))
             Me.Height = SourceWindowset.Dimensions.GetDimensionValue(Dimension.ReservedDimensionNames.ApplyReservedDimensionName(SharedLibrary.GetTipToTipType(SourceWindowset), Dimension.ReservedDimensionTypes.TipToTipHeight))
             Me.Facing = SourceWindowset.Facing
-            Me.Shape = SourceWindowset.Shape
+            Me.Shape = CType(SourceWindowset.Shape, ExtendedShapes)
             Me.ShortSide = SourceWindowset.Dimensions.GetDimensionValue(Dimension.ReservedDimensionNames.ApplyReservedDimensionName(SharedLibrary.GetTipToTipType(SourceWindowset), Dimension.ReservedDimensionTypes.TipToTipFrameShortSide), Me.ShortSide)
             Me.HeadLength = SourceWindowset.Dimensions.GetDimensionValue(Dimension.ReservedDimensionNames.ApplyReservedDimensionName(SharedLibrary.GetTipToTipType(SourceWindowset), Dimension.ReservedDimensionTypes.TipToTipFrameHead), Me.HeadLength)
             Me.Radius = SourceWindowset.Dimensions.GetDimensionValue(Dimension.ReservedDimensionNames.ApplyReservedDimensionName(SharedLibrary.GetTipToTipType(SourceWindowset), Dimension.ReservedDimensionTypes.TipToTipFrameRadius), Me.Radius)
@@ -358,7 +358,7 @@ Public Class GeneralShapeParametric
             Me.Facing = SourceWindowset.Facing
             Me.Width = SourceWindowset.Width
             Me.Height = SourceWindowset.Height
-            Me.Shape = SourceWindowset.Shape
+            Me.Shape = CType(SourceWindowset.Shape, ExtendedShapes)
             ' Overall frame dimension names are not keyed by shape, unlike the per-window
             ' lookup.
             If Not IsNothing(SourceWindowset.Dimensions.Item(WeltaRia.Dimension.ReservedDimensionNames.ApplyReservedDimensionName(WeltaRia.Dimension.ReservedDimensionTypes.OverallFrameHead))) Then
@@ -484,7 +484,7 @@ Public Class StandardFrameParametric
     ''' <summary>
     ''' The inside component receives Nothing for the layer list, unlike the frame's own call.
     ''' </summary>
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Dim ALReturn As System.Collections.ArrayList = MyBase.DrawMeLayers(oALLayers)
 
         If Not IsNothing(oInsideFrameComponent) AndAlso oInsideFrameComponent.ValidForDrawing Then
@@ -571,7 +571,7 @@ Public Class StandardSashParametric
     Public Overrides Function ValidForDrawing() As Boolean
         Return MyBase.ValidForDrawing()
     End Function
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Return MyBase.DrawMeLayers(oALLayers)
     End Function
 #End Region
@@ -617,7 +617,7 @@ Public Class StandardSlabParametric
     Public Overrides Function ValidForDrawing() As Boolean
         Return MyBase.ValidForDrawing()
     End Function
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
         Return MyBase.DrawMeLayers(oALLayers)
     End Function
 #End Region

@@ -133,6 +133,11 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
     ''' Copies the fields directly, including sID, so the new line shares this line's ID. Points
     ''' are not passed through FixAproximationError again.
     ''' </summary>
+    ''' <summary>A copy of a component known to be a LineComponent (callers pass it as an IComponent).</summary>
+    Public Sub New(ByVal SourceComponent As IComponent)
+        Me.New(DirectCast(SourceComponent, LineComponent))
+    End Sub
+
     Public Sub New(ByVal SourceItem As LineComponent)
         Me.New()
         Me.DefaultPrimeLineWidth = SourceItem.DefaultPrimeLineWidth
@@ -362,7 +367,7 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
         End If
     End Function
 
-    Public Function GetFacing() As FacingTypes
+    Public Function GetFacing() As FacingTypes Implements IComponent.GetFacing
         ' Sloped means both differences are at least 0.001, so SlopeValue is non-zero here and
         ' one of the two branches returns. Vertical and horizontal lines give Package12.
         If GetLineOrientation() = LineComponentOrientations.Sloped Then
@@ -482,17 +487,17 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
                     ' by that exact stored end point, so callers can compare it directly with
                     ' the end points.
                     For i As Integer = 0 To GetIntersectionPoints.Count - 1
-                        If SharedLibrary.MathHelpers.PointsAreEqual(StartPoint, GetIntersectionPoints(i)) Then : GetIntersectionPoints(i) = Me.StartPoint
-                        ElseIf SharedLibrary.MathHelpers.PointsAreEqual(EndPoint, GetIntersectionPoints(i)) Then : GetIntersectionPoints(i) = Me.EndPoint
-                        ElseIf SharedLibrary.MathHelpers.PointsAreEqual(CompairComponent.StartPoint, GetIntersectionPoints(i)) Then : GetIntersectionPoints(i) = CompairComponent.StartPoint
-                        ElseIf SharedLibrary.MathHelpers.PointsAreEqual(CompairComponent.EndPoint, GetIntersectionPoints(i)) Then : GetIntersectionPoints(i) = CompairComponent.EndPoint
+                        If SharedLibrary.MathHelpers.PointsAreEqual(StartPoint, GetIntersectionPoints.Item(i)) Then : GetIntersectionPoints.Item(i) = Me.StartPoint
+                        ElseIf SharedLibrary.MathHelpers.PointsAreEqual(EndPoint, GetIntersectionPoints.Item(i)) Then : GetIntersectionPoints.Item(i) = Me.EndPoint
+                        ElseIf SharedLibrary.MathHelpers.PointsAreEqual(CompairComponent.StartPoint, GetIntersectionPoints.Item(i)) Then : GetIntersectionPoints.Item(i) = CompairComponent.StartPoint
+                        ElseIf SharedLibrary.MathHelpers.PointsAreEqual(CompairComponent.EndPoint, GetIntersectionPoints.Item(i)) Then : GetIntersectionPoints.Item(i) = CompairComponent.EndPoint
                         End If
                     Next
                 End If
 
                 For i As Integer = 0 To GetIntersectionPoints.Count - 1
                     For r As Integer = i + 1 To GetIntersectionPoints.Count - 1
-                        If SharedLibrary.MathHelpers.PointsAreEqual(GetIntersectionPoints(i), GetIntersectionPoints(r)) Then
+                        If SharedLibrary.MathHelpers.PointsAreEqual(GetIntersectionPoints.Item(i), GetIntersectionPoints.Item(r)) Then
                             GetIntersectionPoints.RemoveAt(r)
                         End If
                     Next
@@ -584,7 +589,7 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
     ''' from the line direction. It runs Magnitude to the opposite side. It has default colour
     ''' and location.
     ''' </summary>
-    Public Function GetPerpendicularNormalComponent(ByVal Magnitude As Double, ByVal Offset As Double) As LineComponent
+    Public Function GetPerpendicularNormalComponent(ByVal Magnitude As Double, ByVal Offset As Double) As LineComponent Implements IComponent.GetPerpendicularNormalComponent
         Dim V1 = GetVector()
         Dim V2 = New VectorComponent()
         Dim V3 = New VectorComponent()
@@ -600,7 +605,7 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
     ''' point a dot in every locale, and F3 gives three decimals. The trailing space lets path
     ''' strings be joined one after another.
     ''' </summary>
-    Public Function GetXAMLPathString() As String
+    Public Function GetXAMLPathString() As String Implements IComponent.GetXAMLPathString
         Return "M " & Me.StartX.ToString("F3", System.Globalization.CultureInfo.InvariantCulture) & "," &
                       (Me.StartY * -1).ToString("F3", System.Globalization.CultureInfo.InvariantCulture) & " L " &
                       Me.EndX.ToString("F3", System.Globalization.CultureInfo.InvariantCulture) & "," &
@@ -612,7 +617,7 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
     ''' lines: 0 is the entity type, 100 a subclass marker, 8 the layer and 62 the colour index.
     ''' Unlike the XAML path, Y is written unchanged.
     ''' </summary>
-    Public Function GetDXFPathString(ByVal LayerName As String) As String
+    Public Function GetDXFPathString(ByVal LayerName As String) As String Implements IComponent.GetDXFPathString
         Dim ACI As String = MyUtility.Color2ACI(Me.Color)
         Dim PathString As String = "  0" & Chr(13) & Chr(10) & "LINE" & Chr(13) & Chr(10) &
                                    "100" & Chr(13) & Chr(10) & "AcDbEntity" & Chr(13) & Chr(10) &
@@ -662,12 +667,12 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
     ''' and KeepColorWhenSelected are not part of the XML. The location is stored as its integer
     ''' value, so renumbering ComponentLocations changes how saved data loads.
     ''' </summary>
-    Public Overrides Function GetSerialization(ByVal ForStandard As Boolean, ByVal ForHashCode As Boolean) As String
+    Public Overrides Function GetSerialization(ByVal ForStandard As Boolean, ByVal ForHashCode As Boolean) As String Implements IComponent.GetSerialization
         Dim XMLSerialization As New System.Text.StringBuilder
         Dim XMLWriter As XmlWriter = XmlWriter.Create(XMLSerialization, TormeVex.XmlSettingHelper.GetSettings())
         XMLWriter.WriteStartElement("LineComponent")
-        XMLWriter.WriteStartElement("StartPoint") : XMLWriter.WriteAttributeString("Value", ZALDETIA.SharedLibrary.DrawingHelpers.PointDToString(Me.oStartPoint, System.Globalization.CultureInfo.InvariantCulture)) : XMLWriter.WriteEndElement()
-        XMLWriter.WriteStartElement("EndPoint") : XMLWriter.WriteAttributeString("Value", ZALDETIA.SharedLibrary.DrawingHelpers.PointDToString(Me.oEndPoint, System.Globalization.CultureInfo.InvariantCulture)) : XMLWriter.WriteEndElement()
+        XMLWriter.WriteStartElement("StartPoint") : XMLWriter.WriteAttributeString("Value", SharedLibrary.DrawingHelpers.PointDToString(Me.oStartPoint, System.Globalization.CultureInfo.InvariantCulture)) : XMLWriter.WriteEndElement()
+        XMLWriter.WriteStartElement("EndPoint") : XMLWriter.WriteAttributeString("Value", SharedLibrary.DrawingHelpers.PointDToString(Me.oEndPoint, System.Globalization.CultureInfo.InvariantCulture)) : XMLWriter.WriteEndElement()
         XMLWriter.WriteStartElement("ComponentLocation") : XMLWriter.WriteAttributeString("Value", CInt(Me.oComponentLocation).ToString) : XMLWriter.WriteEndElement()
         XMLWriter.WriteStartElement("Color") : XMLWriter.WriteAttributeString("Value", Me.oColor.ToArgb().ToString) : XMLWriter.WriteEndElement()
         XMLWriter.WriteEndElement()
@@ -693,8 +698,8 @@ Public Class LineComponent : Inherits ASerializableADP : Implements IComponent
             For Each MemberNode As XmlNode In ADPNode.ChildNodes
                 Dim MemberValue As String = "" : If IsNothing(MemberNode.Attributes("Value")) = False Then MemberValue = MemberNode.Attributes("Value").Value
                 Select Case MemberNode.Name
-                    Case "StartPoint" : Me.oStartPoint = ZALDETIA.SharedLibrary.DrawingHelpers.ParsePointD(MemberValue, System.Globalization.CultureInfo.InvariantCulture)
-                    Case "EndPoint" : Me.oEndPoint = ZALDETIA.SharedLibrary.DrawingHelpers.ParsePointD(MemberValue, System.Globalization.CultureInfo.InvariantCulture)
+                    Case "StartPoint" : Me.oStartPoint = SharedLibrary.DrawingHelpers.ParsePointD(MemberValue, System.Globalization.CultureInfo.InvariantCulture)
+                    Case "EndPoint" : Me.oEndPoint = SharedLibrary.DrawingHelpers.ParsePointD(MemberValue, System.Globalization.CultureInfo.InvariantCulture)
                     ' The text is the integer written by GetSerialization, converted back to
                     ' the enum.
                     Case "ComponentLocation" : Me.oComponentLocation = CType(MemberValue, ComponentLocations)

@@ -1,4 +1,4 @@
-Imports WeltaRia.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports System.Xml
 
 Public Class StileAndRailDoor
@@ -275,7 +275,7 @@ Public Class StileAndRailDoor
 
 #Region "Drawing"
 
-    Public Overrides Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overrides Function DrawMeLayers(Optional ByRef oALLayers As System.Collections.ArrayList = Nothing) As System.Collections.ArrayList
 
         Dim result As New ArrayList
 

@@ -1,8 +1,8 @@
 Imports System.Text.RegularExpressions
-Imports WeltaRia.CommonConstants
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports WeltaRia.CommonWindowInit
 Imports WeltaRia.InventoryFilterGeneration
-Imports WeltaRia.MullHelpers
+Imports WeltaRia.PKLibrary.MullHelpers
 Imports WeltaRia.DataStore
 Imports WeltaRia.CalcService
 Imports System.Data.OleDb

@@ -8,9 +8,9 @@ Imports WeltaRia.VSACheckRoutines
 Imports WeltaRia.VSAGlassRoutines
 Imports ZALDETIA.Services
 Imports ZALDETIA.SharedLibrary
-Imports SharedLibrary.CalcComLengthHelpers
-Imports SharedLibrary.GlazingHelpers
-Imports SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.CalcComLengthHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.GlazingHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 
 Partial Public Class BillOfMaterials_Hardware_Misc
     Inherits VSAPKLibrary
@@ -106,7 +106,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                         If bIsRISO And oGlass.SubUnitName = "Upper Glass" Then
 
 
-                            Dim gSquare As New EightySeries.GeneralShapeParametric
+                            Dim gSquare As New GeneralShapeParametric
                             Dim rWindow As New WeltaRia.Window
                             gSquare.Shape = ExtendedShapes.GeneralShapeParametric
                             gSquare.StartX = oGlass.StartX

@@ -5,8 +5,8 @@ Imports System.Math
 Imports ZALDETIA.Components.Utils
 Imports ZALDETIA.Components.XmlMgt
 Imports ZALDETIA.ComponentLibraries
-Imports CSSharedFunctions
-Imports CommonConstants
+Imports WeltaRia.PKLibrary.CSSharedFunctions
+Imports WeltaRia.PKLibrary.CommonConstants
 Partial Public Class BillOfMaterials_Wrapping
 	Inherits VSAPKLibrary
 

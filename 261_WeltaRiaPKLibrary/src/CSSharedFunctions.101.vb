@@ -375,14 +375,14 @@ Partial Public Class CSSharedFunctions
     Public Shared Function DynamicDefaulting_IsDynamicDefaultingAllowed_Question(ByRef oQ As Question, ByVal SourceWindow As Window, ByVal iVersion As Integer) As Boolean   ' D2551
         Return DynamicDefaulting_IsDynamicDefaultingAllowed(oQ, SourceWindow, iVersion)
     End Function
-    Public Shared Function DynamicDefaulting_IsDynamicDefaultingAllowed(ByRef oQ As Question, ByVal SourceWindow As Window, ByVal iVersion As Integer) As Boolean
+    Public Shared Function DynamicDefaulting_IsDynamicDefaultingAllowed(ByRef oQ As Question, ByVal SourceWindow As Window, Optional ByVal iVersion As Integer = 0) As Boolean
         ' Hidden questions, and select questions with fewer than two visible answers, are never
         ' defaulted. Or and And do not short-circuit, so VisibleAnswerCount is called for every
         ' question type that reaches that term.
         If oQ Is Nothing OrElse SourceWindow Is Nothing OrElse Not oQ.Visible OrElse ((oQ.QuestionType = QuestionTypes.MultiSelect Or oQ.QuestionType = QuestionTypes.SingleSelect) And oQ.Answers.VisibleAnswerCount() < 2) Then Return False
         Return DynamicDefaulting_IsDynamicDefaultingAllowed_FinalCheck(SourceWindow, oQ.BackendName, oQ.AnsweredBy, oQ.CurrentAnswer, oQ.PreferredAnswer, iVersion)
     End Function
-    Public Shared Function DynamicDefaulting_IsDynamicDefaultingAllowed(ByRef oDim As Dimension, ByVal SourceWindow As Window, ByVal iVersion As Integer) As Boolean
+    Public Shared Function DynamicDefaulting_IsDynamicDefaultingAllowed(ByRef oDim As Dimension, ByVal SourceWindow As Window, Optional ByVal iVersion As Integer = 0) As Boolean
         If oDim Is Nothing OrElse SourceWindow Is Nothing OrElse Not oDim.Visible OrElse ((oDim.QuestionType = QuestionTypes.MultiSelect Or oDim.QuestionType = QuestionTypes.SingleSelect) And oDim.Answers.VisibleAnswerCount() < 2) Then Return False
         Return DynamicDefaulting_IsDynamicDefaultingAllowed_FinalCheck(SourceWindow, oDim.BackendName, oDim.AnsweredBy, oDim.CurrentAnswer, oDim.PreferredAnswer, iVersion)
     End Function
@@ -676,7 +676,7 @@ Partial Public Class CSSharedFunctions
     ''' example, 13 with iVersion 14 translates and 14 does not. A missing, empty or non-numeric
     ''' helper means no translation.
     ''' </summary>
-    Public Shared Function QATranslate_IsTranslateAllowed(ByVal SourceWindow As AWindow, ByVal iVersion As Integer) As Boolean
+    Public Shared Function QATranslate_IsTranslateAllowed(ByVal SourceWindow As AWindow, Optional ByVal iVersion As Integer = 0) As Boolean
         ' 11/17/2009 we are now creating a Translation specific question group under the Unit that will stoe the translate version information  "Translate Helper".
         ' It is a string value, non-hidden however, the default value will be hidden.  The first time the user runs a translate he will answer it, for an existing order
         ' Eng. will answer it with a previous version number, 13 (hidden).  Configurator will answer it with the latest PK code version, 101 (E,Q,I),

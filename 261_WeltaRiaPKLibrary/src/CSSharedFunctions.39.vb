@@ -14,9 +14,9 @@ Imports WeltaRia
 Imports WeltaRia.AMath
 Imports WeltaRia.Data
 Imports WeltaRia.Graphics
-Imports WeltaRia.CommonConstants
-Imports WeltaRia.SharedLibrary
-Imports WeltaRia.SharedLibrary.CalcComLengthHelpers
+Imports WeltaRia.PKLibrary.CommonConstants
+Imports WeltaRia.PKLibrary.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary.CalcComLengthHelpers
 
 Partial Public Class CSSharedFunctions
     Inherits VSAPKLibrary

@@ -11,6 +11,13 @@ namespace TormeVex
             Instructions = new MultilevelBomInstructionList();
         }
 
+        /// <summary>A part of that code, used that many times.</summary>
+        public MultilevelBomPart(string ID, double Value = 1) : this()
+        {
+            this.ID = ID;
+            this.Value = Value;
+        }
+
         public string ID { get; set; }
 
         public double Value { get; set; }
@@ -20,5 +27,14 @@ namespace TormeVex
         public bool SpecialOrder { get; set; }
 
         public MultilevelBomInstructionList Instructions { get; set; }
+
+        // What the part is, and how it is made or bought.
+        public string Description { get; set; }
+        public string Machine { get; set; }
+        public string WorkCenter { get; set; }
+        public string LotNumber { get; set; }
+        public bool NewLot { get; set; }
+        public bool Purchased { get; set; }
+        public bool IsReplacement { get; set; }
     }
 }

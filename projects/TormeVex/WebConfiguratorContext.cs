@@ -4,6 +4,13 @@ namespace TormeVex
     public enum WebConfiguratorContext
     {
         Unknown,
-        NotSet
+        NotSet,
+        e5SeriesPartConfigurator,
+        eAutomationPartConfigurator,
+        eModelConstruction,
+        eNone,
+        Inspire,
+        Vendo,
+        WebDealerEntry
     }
 }

@@ -30,12 +30,12 @@ namespace WeltaRia
         }
 
         /// <summary>Answers a dimension of the window set and records who answered it.</summary>
-        public virtual void TrackDimensionChange(Dimension dimension, Answer answer, AnsweredBy answeredBy)
+        public virtual void TrackDimensionChange(Dimension dimension, Answer answer, AnsweredBy answeredBy = AnsweredBy.Code)
         {
             dimension.SetCurrentAnswerAndAnsweredBy(answer, answeredBy);
         }
         /// <summary>Sets up what the PK window set reads from the database; a PK class adds its own.</summary>
-        public virtual void TrackDimensionChange(Dimension dimension, string value, AnsweredBy answeredBy)
+        public virtual void TrackDimensionChange(Dimension dimension, string value, AnsweredBy answeredBy = AnsweredBy.Code)
         {
             Answer answer = dimension.Answers.Find(a => a.BackendName == value);
             if (answer != null)
@@ -49,18 +49,18 @@ namespace WeltaRia
                 dimension.SetValueAndAnsweredBy(number, answeredBy);
             }
         }
-        public virtual void TrackDimensionChange(Dimension dimension, float value, AnsweredBy answeredBy)
+        public virtual void TrackDimensionChange(Dimension dimension, float value, AnsweredBy answeredBy = AnsweredBy.Code)
         {
             dimension.SetValueAndAnsweredBy(value, answeredBy);
         }
         /// <summary>Answers a question with a value and records who answered it.</summary>
-        public virtual void TrackQuestionChange(Question question, float value, AnsweredBy answeredBy)
+        public virtual void TrackQuestionChange(Question question, float value, AnsweredBy answeredBy = AnsweredBy.Code)
         {
             question.CurrentFloatValue = value;
             question.AnsweredBy = answeredBy;
         }
         /// <summary>Answers a question with the answer of that backend name, or with the text as its value.</summary>
-        public virtual void TrackQuestionChange(Question question, string value, AnsweredBy answeredBy)
+        public virtual void TrackQuestionChange(Question question, string value, AnsweredBy answeredBy = AnsweredBy.Code)
         {
             Answer answer = question.Answers.Find(a => a.BackendName == value);
             if (answer != null)
@@ -73,10 +73,49 @@ namespace WeltaRia
             }
             question.AnsweredBy = answeredBy;
         }
-        public virtual void TrackQuestionChange(Question question, Answer answer, AnsweredBy answeredBy)
+        public virtual void TrackQuestionChange(Question question, Answer answer, AnsweredBy answeredBy = AnsweredBy.Code)
         {
             question.CurrentAnswer = answer;
             question.AnsweredBy = answeredBy;
+        }
+
+        /// <summary>A pricing attribute of the object's data access (see IDataAccess.LookupPricingAttr).</summary>
+        public float LookupPricingAttr(string PriceCode, string PriceGroup, string Attr1, string Attr2)
+        {
+            return DataAccess.LookupPricingAttr(PriceCode, PriceGroup, Attr1, Attr2);
+        }
+
+        public float LookupPricingAttr(string PriceCode, string PriceGroup, string Attr1, string Attr2, int priceBook)
+        {
+            return DataAccess.LookupPricingAttr(PriceCode, PriceGroup, Attr1, Attr2, priceBook);
+        }
+
+        /// <summary>A pricing dimension of the object's data access (see IDataAccess.LookupPricingDim).</summary>
+        public float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode, int priceBook)
+        {
+            return DataAccess.LookupPricingDim(PriceCode, PriceGroup, Width, Height, ref ReturnCode, priceBook);
+        }
+
+        public string LookupDimAttr(string Code, string Group, float Width, float Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode)
+        {
+            return DataAccess.LookupDimAttr(Code, Group, Width, Height, ref ReturnCode);
+        }
+
+        /// <summary>An attribute of table Group, found by its three keys.</summary>
+        public string LookupAttribute(string Group, string Attr1, string Attr2, string Attr3)
+        {
+            return DataAccess.LookupAttribute(Attr1, Attr2, Attr3, Group);
+        }
+
+        /// <summary>The attribute row value of a numbered attribute group.</summary>
+        public string LookupAttribute(int Group, string Attr1, string Attr2, string Attr3)
+        {
+            return LookupAttribute(Group.ToString(), Attr1, Attr2, Attr3);
+        }
+
+        public int GetLeadTimeCodeValue(string LeadTimeCode)
+        {
+            return DataAccess.GetLeadTimeCodeValue(LeadTimeCode);
         }
     }
 }

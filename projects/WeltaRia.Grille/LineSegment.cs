@@ -1,11 +1,17 @@
+using System;
+
 namespace WeltaRia
 {
-    public class LineSegment
+    public class LineSegment : ISegment
     {
         public float StartX { get; set; }
         public float StartY { get; set; }
         public float EndX { get; set; }
         public float EndY { get; set; }
+
+        public LineSegment()
+        {
+        }
 
         public LineSegment(float StartX, float StartY, float EndX, float EndY)
         {
@@ -13,6 +19,48 @@ namespace WeltaRia
             this.StartY = StartY;
             this.EndX = EndX;
             this.EndY = EndY;
+        }
+
+        /// <summary>The segment a drawn line stands for.</summary>
+        public LineSegment(ZALDETIA.Controls.RenderControl.Primes.DrawLine Line) : this(Line.X1, Line.Y1, Line.X2, Line.Y2)
+        {
+        }
+
+        /// <summary>The slope (rise over run; infinite for a vertical line) and the angle in radians.</summary>
+        public double CalculateSlope()
+        {
+            return (EndY - StartY) / (double)(EndX - StartX);
+        }
+
+        public double CalculateAngle()
+        {
+            return Math.Atan2(EndY - StartY, EndX - StartX);
+        }
+
+        public SegmentTypes SegmentType
+        {
+            get { return SegmentTypes.Line; }
+        }
+
+        public Point GetStartPoint()
+        {
+            return new Point(StartX, StartY);
+        }
+
+        public Point GetEndPoint()
+        {
+            return new Point(EndX, EndY);
+        }
+
+        public float Length
+        {
+            get { return (float)Math.Sqrt((EndX - StartX) * (EndX - StartX) + (EndY - StartY) * (EndY - StartY)); }
+        }
+
+        /// <summary>A copy of the segment.</summary>
+        public ISegment CloneMe()
+        {
+            return (ISegment)MemberwiseClone();
         }
     }
 }

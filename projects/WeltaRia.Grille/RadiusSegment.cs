@@ -1,13 +1,19 @@
+using System;
+
 namespace WeltaRia
 {
     /// <summary>An arc about (CenterX, CenterY), from StartAngle through EndAngle more.</summary>
-    public class RadiusSegment
+    public class RadiusSegment : ISegment
     {
         public float Radius { get; set; }
         public float CenterX { get; set; }
         public float CenterY { get; set; }
         public float StartAngle { get; set; }
         public float EndAngle { get; set; }
+
+        public RadiusSegment()
+        {
+        }
 
         public RadiusSegment(float Radius, float CenterX, float CenterY, float StartAngle, float EndAngle)
         {
@@ -16,6 +22,39 @@ namespace WeltaRia
             this.CenterY = CenterY;
             this.StartAngle = StartAngle;
             this.EndAngle = EndAngle;
+        }
+
+        // The arc runs from StartAngle to EndAngle, in degrees, around its center.
+        public SegmentTypes SegmentType
+        {
+            get { return SegmentTypes.Radius; }
+        }
+
+        public Point GetStartPoint()
+        {
+            return PointAt(StartAngle);
+        }
+
+        public Point GetEndPoint()
+        {
+            return PointAt(EndAngle);
+        }
+
+        private Point PointAt(float Degrees)
+        {
+            double radians = Degrees * Math.PI / 180;
+            return new Point((float)(CenterX + Radius * Math.Cos(radians)), (float)(CenterY + Radius * Math.Sin(radians)));
+        }
+
+        public float Length
+        {
+            get { return (float)(Radius * Math.Abs(EndAngle - StartAngle) * Math.PI / 180); }
+        }
+
+        /// <summary>A copy of the segment.</summary>
+        public ISegment CloneMe()
+        {
+            return (ISegment)MemberwiseClone();
         }
     }
 }

@@ -7,7 +7,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     /// An arc of a circle, running counter-clockwise from StartAngle to EndAngle (degrees from
     /// the +x axis). (X1,Y1) is its start point and (X2,Y2) its end point.
     /// </summary>
-    public class DrawArc : IDrawItems
+    public class DrawArc : ADrawItems
     {
         public float CenterX;
         public float CenterY;
@@ -61,7 +61,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         public float X2 { get { return CenterX + Radius * (float)Math.Cos(EndAngleRaw * Math.PI / 180); } }
         public float Y2 { get { return CenterY + Radius * (float)Math.Sin(EndAngleRaw * Math.PI / 180); } }
 
-        public RectangleF GetThisPrimeBounds()
+        public override RectangleF GetThisPrimeBounds()
         {
             return new PrimeHelper().GetArcBounds(this);
         }
@@ -73,6 +73,19 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         public int ComparePointsTo(DrawArc Other)
         {
             return PrimeHelper.CompareEnds(X1, Y1, X2, Y2, Other.X1, Other.Y1, Other.X2, Other.Y2);
+        }
+
+        /// <summary>The start angle and the sweep, in radians; the width of the arc's circle.</summary>
+        public float StartAngleR { get { return (float)(StartAngle * Math.PI / 180); } }
+        public float EndAngleR { get { return (float)(SweepAngle * Math.PI / 180); } }
+        public float Width { get { return 2 * Radius; } }
+
+        /// <summary>An arc from one absolute angle to another, in degrees.</summary>
+        public static DrawArc GenerateFromAbsoluteStartEndAngles(float CenterX, float CenterY, float Radius, float StartAngle, float EndAngle, bool Reverse, float LineWidth, Color LineColor, int LineStyle)
+        {
+            return Reverse
+                ? new DrawArc(CenterX, CenterY, Radius, EndAngle, StartAngle, LineWidth, LineColor, LineStyle)
+                : new DrawArc(CenterX, CenterY, Radius, StartAngle, EndAngle, LineWidth, LineColor, LineStyle);
         }
     }
 }

@@ -5,10 +5,10 @@ using System.Drawing;
 namespace ZALDETIA.Controls.RenderControl.Primes
 {
     /// <summary>
-    /// A closed outline made of lines and arcs, filled as Fill says. A region arc starts at
+    /// A closed outline made of lines and arcs, filled as FillPrime says, in the Fill color. A region arc starts at
     /// StartAngle and sweeps EndAngle degrees clockwise on screen (y down), as a Graphics arc.
     /// </summary>
-    public class DrawRegion : IDrawItems
+    public class DrawRegion : ADrawItems
     {
         public enum RegionType
         {
@@ -46,7 +46,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         }
 
         public ArrayList RegionItems = new ArrayList();
-        public PrimeFill Fill;
+        public Color Fill;
         public int LineStyle;
 
         public DrawRegion()
@@ -55,7 +55,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
 
         public DrawRegion(PrimeFill Fill)
         {
-            this.Fill = Fill;
+            FillPrime = Fill;
         }
 
         public void AddLine(float X1, float Y1, float X2, float Y2)
@@ -79,7 +79,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
             RegionItems.Add(new RegionItem(RegionType.Arc, arc));
         }
 
-        public RectangleF GetThisPrimeBounds()
+        public override RectangleF GetThisPrimeBounds()
         {
             RectangleF bounds = RectangleF.Empty;
             bool first = true;
@@ -100,6 +100,16 @@ namespace ZALDETIA.Controls.RenderControl.Primes
                 first = false;
             }
             return bounds;
+        }
+
+        /// <summary>The region's outline color, its fill color (Fill) and style (FillPrime), and the image it is filled with.</summary>
+        public Color LineColor;
+        public PrimeFill FillPrime;
+        public string ImagePath;
+
+        public void SetImage(string Path)
+        {
+            ImagePath = Path;
         }
     }
 }

@@ -10,6 +10,7 @@ namespace TormeVex.Quotation
         Returns,
         PC,
         CreditMemo,
-        OPTION_QUOTE
+        OPTION_QUOTE,
+        FieldService
     }
 }

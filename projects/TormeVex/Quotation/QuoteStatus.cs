@@ -26,6 +26,7 @@ namespace TormeVex.Quotation
         ReadyForRelease,
         DELETED,
         TEMPLATE,
-        Quote
+        Quote,
+        New_quote
     }
 }

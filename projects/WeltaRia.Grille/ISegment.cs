@@ -1,0 +1,12 @@
+namespace WeltaRia
+{
+    /// <summary>A segment of a unit's outline: a line or an arc.</summary>
+    public interface ISegment
+    {
+        SegmentTypes SegmentType { get; }
+        Point GetStartPoint();
+        Point GetEndPoint();
+        float Length { get; }
+        ISegment CloneMe();
+    }
+}
