@@ -17,6 +17,15 @@ namespace WeltaRia.WebCommon.Encryption
 
         public byte[] Bytes { get; set; }
 
+        /// <summary>New random bytes of the given length, a password's salt.</summary>
+        public byte[] CreateSalt(int size)
+        {
+            byte[] salt = new byte[size];
+            using (System.Security.Cryptography.RandomNumberGenerator rng = System.Security.Cryptography.RandomNumberGenerator.Create())
+                rng.GetBytes(salt);
+            return salt;
+        }
+
         /// <summary>No bytes yet (Bytes is set later).</summary>
         public Data()
         {

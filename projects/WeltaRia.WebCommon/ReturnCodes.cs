@@ -30,6 +30,8 @@ namespace WeltaRia.WebCommon
         ReturnCodesComplete,
         DataFailure,
         NoRecordsFound,
+        ConcurrencyViolation,
+        ItemNotFound,
         KeyExchangeSuccess = Success,
         SUCCESSFUL = Success,
     }

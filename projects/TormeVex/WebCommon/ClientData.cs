@@ -13,7 +13,7 @@ namespace WeltaRia.WebCommon
         /// <summary>The client's extra fields 1 to 25 (index 0 to 24).</summary>
         public string[] ExtraFields { get; set; } = new string[25];
         public TormeVex.CurrencyCodeTypes CurrencyCode { get; set; }
-        public decimal CreditBalance { get; set; }
+        public double CreditBalance { get; set; }
 
         public string CreditCardNumber { get; set; }
         public string Installation { get; set; }

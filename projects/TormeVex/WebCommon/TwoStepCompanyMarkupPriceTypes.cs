@@ -2,6 +2,7 @@ namespace WeltaRia.WebCommon
 {
     public enum TwoStepCompanyMarkupPriceTypes
     {
+        ProductPrice,
         TwoStepCostOnly,
 
     }

@@ -2,6 +2,7 @@ namespace WeltaRia.WebCommon
 {
     public enum TwoStepCompanyMarkupTypes
     {
+        Unknown,
         TwoStepDefault,
         NoRestriction,
 

@@ -10,6 +10,7 @@ namespace WeltaRia.WebCommon
         public string SecurityXML { get; set; }
         public bool NeedsAttention { get; set; }
         public bool IsInactive { get; set; }
+        public short FulfillmentType { get; set; }
 
     }
 }
