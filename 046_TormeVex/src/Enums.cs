@@ -438,6 +438,7 @@ namespace TormeVex
         UnitConfigurator,
         Unit,
         WebToPrint,
+        Unitary,
     }
 
     public enum ContactShippingRequiredField

@@ -41,7 +41,7 @@ namespace WeltaRia
 
     public bool QuoteUploadNeeded(Guid quoteID)
     {
-      return (m_oAppObject.LocalDataAccess.GetQuoteDirtyBit(quoteID) == 1);
+      return ((int)m_oAppObject.LocalDataAccess.GetQuoteDirtyBit(quoteID) == 1);
     }
 
     public bool UploadQuote(Guid quoteID)

@@ -60,7 +60,7 @@ namespace WeltaRia
       m_oAppObject = AppObject;
       m_eLoginState = loginState;
       m_sAppPath = typeof(VendorRemoteHost).Assembly.Location;
-      m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf("\\"));
+      m_sAppPath = Path.GetDirectoryName(m_sAppPath);
       m_oLog = new LogUtility(m_sAppPath, m_sLogFileName);
       m_oProgrammingPoints = programmingPoints;
     }
@@ -553,7 +553,7 @@ namespace WeltaRia
       {
         outputFile.QuoteXML = quote.GetSerialization(true);
         outputFile.ProcessedQuoteID = quote.QuotationID;
-        outputFile.QuoteIsDirty = (m_oAppObject != null && m_oAppObject.LocalDataAccess.GetQuoteDirtyBit(quote.QuotationID) == 1);
+        outputFile.QuoteIsDirty = (m_oAppObject != null && (int)m_oAppObject.LocalDataAccess.GetQuoteDirtyBit(quote.QuotationID) == 1);
       }
 
       if (UploadedQuoteID != Guid.Empty)

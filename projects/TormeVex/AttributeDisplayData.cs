@@ -34,6 +34,23 @@ namespace TormeVex
             }
         }
 
+        /// <summary>
+        /// The attributes of every line of the quote, as for each master above; includeHiddenAnswers
+        /// keeps the lines' empty fields too. The quote's lines carry no company pricing categories,
+        /// brand rights, parent, accessory or additional lines apart from their extra fields, so the
+        /// other choices leave the rows as they are.
+        /// </summary>
+        public AttributeDisplayData(Quotation.clsQuotation quote, Guid configuratorID, bool includeCompanyPricingCategories, bool includeAllConfigurators,
+            bool includeHiddenAnswers, bool hideLinesForInaccessibleBrands, bool processPreferences, bool hideAdditionalLines, bool hideParentAttributes,
+            bool hideAccessoryAttributes)
+        {
+            ConfiguratorID = configuratorID;
+            foreach (Quotation.clsLineItemMaster lineItemMaster in quote.LineItemMasters)
+            {
+                Rows.AddRange(new AttributeDisplayData(lineItemMaster, configuratorID, includeHiddenAnswers, includeHiddenAnswers).Rows);
+            }
+        }
+
         /// <summary>The attribute rows as XML; compact leaves out the rows without a value.</summary>
         public string GetSerialization(bool compact)
         {

@@ -1,3 +1,6 @@
+using ZALDETIA.ApplicationObject;
+using TormeVex.Quotation;
+
 namespace WeltaRia.ProgrammingPoints
 {
     /// <summary>
@@ -50,6 +53,100 @@ namespace WeltaRia.ProgrammingPoints
         public virtual bool PrintSpecialOrderContractFromReportForm(ReportFormIntegrationParameters parameters)
         {
             return false;
+        }
+
+        /// <summary>
+        /// Set by a hook that changed the quote on screen; the host then shows the quote again and
+        /// clears it.
+        /// </summary>
+        public bool RefreshQuote { get; set; }
+
+        /// <summary>Raised when the client starts, once the user is signed in, before its main window is built.</summary>
+        public virtual void BeforeLaunchBraberen(BeforeLaunchBraberenInfo launchInfo)
+        {
+        }
+
+        /// <summary>Raised once the client's main window is built.</summary>
+        public virtual void AfterLaunchBraberen(AfterLaunchBraberenInfo launchInfo)
+        {
+        }
+
+        /// <summary>Before an alternate is cloned from the quote. By default it is made, with the price override form.</summary>
+        public virtual BeforeCreateAlternateResults BeforeCreateAlternate(BeforeCreateAlternateParameters parameters)
+        {
+            return new BeforeCreateAlternateResults();
+        }
+
+        /// <summary>Once the alternate's lines are chosen. Returning false abandons the alternate.</summary>
+        public virtual bool DuringCreateAlternateAfterLinesSelected(clsQuotation newQuote, clsApplicationObject appObject)
+        {
+            return true;
+        }
+
+        /// <summary>Before the alternate's lines are updated. By default they are.</summary>
+        public virtual SkipUpdatePKResults BeforeAlternateQuoteWarning(BeforeAlternateQuoteWarningParam parameters)
+        {
+            return new SkipUpdatePKResults();
+        }
+
+        /// <summary>Once an alternate is built, before it is saved. Returning false abandons it.</summary>
+        public virtual bool AfterCreateAlternate(AfterQuoteCopyOrAlternateInfo Params)
+        {
+            return true;
+        }
+
+        /// <summary>Before a quote is copied. Returning false stops the copy.</summary>
+        public virtual bool BeforeQuoteCopy(clsQuotation quote, clsApplicationObject appObject)
+        {
+            return true;
+        }
+
+        /// <summary>While a quote is copied, before its lines are updated. By default nothing is skipped.</summary>
+        public virtual DuringCopyQuoteBeforeUpdateResults DuringCopyQuoteBeforeUpdateWithOutput(DuringCopyQuoteBeforeUpdateParameters Param)
+        {
+            return new DuringCopyQuoteBeforeUpdateResults();
+        }
+
+        /// <summary>While a quote is copied, once the override prices to keep are chosen. By default the host's choice stands.</summary>
+        public virtual SkipUpdatePKResults DuringCopyQuoteAfterPriceOverrideForm(DuringCopyQuoteAfterPriceOverrideParameters parameters)
+        {
+            return new SkipUpdatePKResults { SkipUpdatePK = parameters.SkipUpdatePK };
+        }
+
+        /// <summary>Before a quote's lines are updated to the latest product knowledge. Returning false stops the operation.</summary>
+        public virtual bool BeforeQuoteUpdatePK(BeforeAndAfterQuoteUpdatePKInfo param)
+        {
+            return true;
+        }
+
+        /// <summary>After a quote's lines are updated to the latest product knowledge. Returning false stops the operation.</summary>
+        public virtual bool AfterQuoteUpdatePK(BeforeAndAfterQuoteUpdatePKInfo Parameters)
+        {
+            return true;
+        }
+
+        /// <summary>Before a quote is saved.</summary>
+        public virtual bool BeforeQuoteSaveEvent(SaveQuoteInfo Param)
+        {
+            return true;
+        }
+
+        /// <summary>After a quote is saved.</summary>
+        public virtual bool AfterQuoteSaveEvent(SaveQuoteInfo Param)
+        {
+            return true;
+        }
+
+        /// <summary>Carries out a suggestion's action on the quote. By default there is nothing to do.</summary>
+        public virtual bool SuggestionTriggeredAction(SuggestionTriggeredActionParameters parameters)
+        {
+            return true;
+        }
+
+        /// <summary>After a line item master is added to the quote for good.</summary>
+        public virtual bool AfterNewLineItemForReal(NewLineItemInfo newLineItemInfo)
+        {
+            return true;
         }
     }
 }

@@ -61,6 +61,12 @@ namespace WeltaRia.Log
             PostMessage(GetMessageFromException(ex));
         }
 
+        /// <summary>An error's message, source and stack trace, one to a line.</summary>
+        public void PostMessage(string message, string source, string stackTrace)
+        {
+            PostMessage(message + Environment.NewLine + source + Environment.NewLine + stackTrace);
+        }
+
         /// <summary>The exception's message followed by those of its inner exceptions, and its stack trace.</summary>
         public static string GetMessageFromException(Exception ex)
         {

@@ -30,6 +30,7 @@ namespace WeltaRia.WebCommon
         ReturnCodesComplete,
         DataFailure,
         NoRecordsFound,
+        Success_QueryFound,
         KeyExchangeSuccess = Success,
         SUCCESSFUL = Success,
     }

@@ -387,6 +387,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "ShowVendorsForClientTaxCodes": ShowVendorsForClientTaxCodes = bValue; break;
                 case "TranslatorCulture": TranslatorCultures.Add(sValue.Trim()); break;
                 case "TranslatorDefaultCulture": TranslatorDefaultCulture = sValue.Trim(); break;
+                default: ProcessClientSetting(Name, sValue, bValue); break;
             }
         }
     }

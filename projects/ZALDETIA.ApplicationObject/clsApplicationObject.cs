@@ -53,6 +53,49 @@ namespace ZALDETIA.ApplicationObject
         /// <summary>The client's data access through the quote web service.</summary>
         public ZALDETIA.RemoteDataAccess.RemoteDataAccess RemoteDataAccess { get; set; }
 
+        /// <summary>What a quote's totals are priced with, for this application's user and configuration.</summary>
+        public TormeVex.Quotation.QuotePricingParams GetQuotePricingParams(TormeVex.Quotation.clsQuotation Quote)
+        {
+            return GetQuotePricingParams(Quote, User, AppConfig, null, false);
+        }
+
+        /// <summary>
+        /// Brings the client's extra fields from the server database into the local one, on a
+        /// worker thread when Threaded; nothing happens without a server database.
+        /// </summary>
+        public void SyncClientData(Guid ClientID, bool Threaded)
+        {
+            if (RemoteDataAccessSQL == null)
+            {
+                return;
+            }
+            System.Threading.ThreadStart oSync = () =>
+            {
+                string[] aFields = new string[25];
+                for (int i = 0; i < aFields.Length; i++)
+                {
+                    aFields[i] = RemoteDataAccessSQL.GetClientExtraField(ClientID, i + 1);
+                }
+                LocalDataAccess.SaveClientExtraFields(ClientID, aFields);
+            };
+            if (Threaded)
+                new System.Threading.Thread(oSync) { IsBackground = true, Name = "SyncClientData" }.Start();
+            else
+                oSync();
+        }
+
+        /// <summary>Whether the server can be reached; the client works offline from its local store when not.</summary>
+        public bool NetworkIsAvailable { get; set; }
+
+        /// <summary>NetworkIsAvailable, as the vendor host names it.</summary>
+        public bool NetworkIsAvaliable
+        {
+            get { return NetworkIsAvailable; }
+        }
+
+        /// <summary>The file, in the application's folder, the vendor remoting host writes its TCP port to for the vendor's system.</summary>
+        public string VendorModePortFile { get; set; } = "VendorModePort.txt";
+
         /// <summary>The folder the application runs from.</summary>
         public string AppPath { get; set; } = System.AppDomain.CurrentDomain.BaseDirectory;
 

@@ -27,6 +27,18 @@ namespace ZALDETIA.IDataAccess
 
         void UnlockQuote(Guid quoteID, Guid userID);
 
+        /// <summary>When the quote's lock was taken.</summary>
+        DateTime GetLockTime(Guid QuoteID);
+
+        /// <summary>The user the data access works for.</summary>
+        Guid UserID { get; }
+
+        /// <summary>The configurator of the type; Guid.Empty when there is none.</summary>
+        Guid GetConfiguratorID(TormeVex.ConfiguratorTypes type);
+
+        /// <summary>The quote's status, names and flags without its lines; its children too when LoadChildren.</summary>
+        QuoteLimitedInfo GetQuoteLimitedInfo(Guid QuoteID, bool LoadChildren);
+
         TormeVex.WorkflowGroupList GetAllWorkflowGroups();
 
         /// <summary>The client's extra field number Field (1 to 25); empty when it has none.</summary>

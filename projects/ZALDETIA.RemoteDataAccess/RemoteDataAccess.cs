@@ -125,6 +125,49 @@ namespace ZALDETIA.RemoteDataAccess
             return eResult;
         }
 
+        /// <summary>
+        /// Whether the server answers at RemoteServer1 + the service's path (SecureService, say):
+        /// any HTTP answer within ten seconds counts.
+        /// </summary>
+        public bool HaveServerConnection(string ServicePath)
+        {
+            try
+            {
+                System.Net.HttpWebRequest oRequest = (System.Net.HttpWebRequest)System.Net.WebRequest.Create(m_oAppConfig.RemoteServer1 + ServicePath);
+                oRequest.Timeout = 10000;
+                using (oRequest.GetResponse())
+                {
+                }
+                return true;
+            }
+            catch (System.Net.WebException e)
+            {
+                return e.Response != null;
+            }
+            catch (UriFormatException)
+            {
+                return false;
+            }
+        }
+
+        /// <summary>When the server's copy of the quote was last updated (Success_QueryFound; NoRecordsFound when it has none).</summary>
+        public ReturnCodes GetQuoteLastUpdated(Guid QuoteID, ref DateTime LastUpdated)
+        {
+            using (sQuoteService.QuoteService oService = CreateQuoteService())
+            {
+                return oService.GetQuoteLastUpdated(QuoteID, ref LastUpdated);
+            }
+        }
+
+        /// <summary>Sends the user's copy of the quote to the server, which keeps it; LastServerUpdate comes back as the server's time of it.</summary>
+        public ReturnCodes UploadQuote(clsQuotation Quote, ref DateTime LastServerUpdate)
+        {
+            using (sQuoteService.QuoteService oService = CreateQuoteService())
+            {
+                return oService.UploadQuote(m_oUser.UserID, Quote.GetSerialization(), ref LastServerUpdate);
+            }
+        }
+
         /// <summary>Asks the server whether, and why, the quote is locked; the reason comes back in Reason.</summary>
         public ReturnCodes IsQuoteLocked(Guid QuoteID, ref int Reason)
         {

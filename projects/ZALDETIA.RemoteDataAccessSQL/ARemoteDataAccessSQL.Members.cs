@@ -18,6 +18,15 @@ namespace ZALDETIA.IDataAccess
 
     public abstract partial class ARemoteDataAccessSQL
     {
+        /// <summary>The program the data access serves (Default for the client).</summary>
+        public RemoteDataAccessSQLContext Context { get; set; }
+
+        /// <summary>Saves the quote with the history action its changes call for.</summary>
+        public void AddSmartQuote(clsQuotation quote, out Guid quoteHistoryID, out bool wasLikelyFirstSave, out DateTime quoteLastModified, out DateTime existingQuoteLastModified)
+        {
+            AddSmartQuote(quote, null, out quoteHistoryID, out wasLikelyFirstSave, out quoteLastModified, out existingQuoteLastModified);
+        }
+
         public abstract ZALDETIA.IDataAccess.QuoteLimitedInfo BuildQuoteTree(Guid QuoteID, bool loadChildren);
         public abstract TwoStepCompanyData GetCompany(Guid CompanyID);
         public abstract TwoStepCompanyDataList GetCompanyList(Guid ClientID);

@@ -11,15 +11,6 @@ using ZALDETIA.IDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {
-    /// <summary>Which program the data access serves; some of them skip loading unit drawings.</summary>
-    public enum RemoteDataAccessSQLContext
-    {
-        Default,
-        PluginWeb,
-        YouPlanItSales,
-        SelectDoc
-    }
-
     /// <summary>
     /// The members of the server data access that its pieces (parts 173, 276) call and that no
     /// piece holds: the loaders of the tables beside a quote's and a line's rows, the parameter
@@ -28,9 +19,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
     /// </summary>
     public partial class RemoteDataAccessSQL
     {
-        /// <summary>The program the data access serves (Default for the client).</summary>
-        public RemoteDataAccessSQLContext Context { get; set; }
-
         /// <summary>Whether unit configurations are stored once per hash code rather than with each line.</summary>
         public bool UseUnitConfigHashing { get; set; } = true;
 

@@ -1,10 +1,12 @@
 // Stand-in for the maker's QuoteService (part of the BaseCampWebServices stand-in): the SOAP web
-// methods ZALDETIA.RemoteDataAccess calls for the dealer integration and the message thread,
+// methods ZALDETIA.RemoteDataAccess calls for the dealer integration, the message thread and the
+// quoting client's vendor host (a quote's last update, a quote uploaded),
 // answered from the data folder:
 //   Users.xml          the users, their password, security, groups and clients (see AutoloaderServices.cs);
 //                      a client may hold <ExtraField> children, its extra fields in order
 //   <application>\FENMERO_*.ver   the application versions the server holds
-//   Quotes\<QuoteID>.xml   each quote in the model's own serialization (clsQuotation.GetSerialization)
+//   Quotes\<QuoteID>.xml   each quote in the model's own serialization (clsQuotation.GetSerialization);
+//                      UploadQuote writes it, and its file time is the quote's last update
 //   Brands.xml         <Brands><Brand ID="n" BackendName=".." DisplayName=".." /></Brands>
 //   Messages\<UserID>.txt  the message waiting for a user, handed out once
 // The dealer integration flags the server sets go to Remote.log.
@@ -107,6 +109,32 @@ namespace BaseCampWebServices
                     AddList(oReply, "versionDetails", new[] { Call["productKnowledgeVersion"], oBrand == null ? string.Empty : oBrand.GetAttribute("BackendName"),
                         oBrand == null ? string.Empty : oBrand.GetAttribute("DisplayName") });
                     break;
+                case "GetQuoteLastUpdated":
+                    string sQuoteFile = QuoteFile(Call["quoteID"]);
+                    if (File.Exists(sQuoteFile))
+                    {
+                        sResult = "Success_QueryFound";
+                        Add(oReply, "lastUpdated", XmlConvert.ToString(File.GetLastWriteTimeUtc(sQuoteFile), XmlDateTimeSerializationMode.Utc));
+                    }
+                    else
+                    {
+                        sResult = "NoRecordsFound";
+                        Add(oReply, "lastUpdated", XmlConvert.ToString(DateTime.MinValue, XmlDateTimeSerializationMode.Unspecified));
+                    }
+                    break;
+                case "UploadQuote":
+                    XmlElement oUploader = User(Call["userID"]);
+                    XmlDocument oUploaded = new XmlDocument();
+                    if (oUploader == null)
+                        sResult = "BadUserID";
+                    else
+                    {
+                        oUploaded.LoadXml(Call["quoteSerialization"]);
+                        Directory.CreateDirectory(Path.Combine(m_sDataPath, "Quotes"));
+                        oUploaded.Save(QuoteFile(oUploaded.DocumentElement.GetAttribute("QuotationID")));
+                    }
+                    Add(oReply, "lastServerUpdate", XmlConvert.ToString(DateTime.UtcNow, XmlDateTimeSerializationMode.Utc));
+                    break;
                 case "GetCurrentMessage":
                     string sMessage = Path.Combine(Path.Combine(m_sDataPath, "Messages"), Call["userID"] + ".txt");
                     if (File.Exists(sMessage))
@@ -129,11 +157,17 @@ namespace BaseCampWebServices
             return Holder == null || string.IsNullOrEmpty(Holder.InnerXml) ? "<ZALDETIASecurity />" : Holder.InnerXml;
         }
 
+        /// <summary>The file the server keeps the quote in, Quotes\<ID>.xml.</summary>
+        private string QuoteFile(string QuoteID)
+        {
+            Guid gQuote;
+            return Path.Combine(Path.Combine(m_sDataPath, "Quotes"), (Guid.TryParse(QuoteID, out gQuote) ? gQuote.ToString() : "-") + ".xml");
+        }
+
         /// <summary>The quote's serialization, null where the server holds no such quote.</summary>
         private XmlDocument Quote(string QuoteID)
         {
-            Guid gQuote;
-            string sFile = Path.Combine(Path.Combine(m_sDataPath, "Quotes"), (Guid.TryParse(QuoteID, out gQuote) ? gQuote.ToString() : "-") + ".xml");
+            string sFile = QuoteFile(QuoteID);
             if (!File.Exists(sFile))
                 return null;
             XmlDocument oQuote = new XmlDocument();

@@ -82,6 +82,10 @@ namespace ResourceScheduling.Tests
         public string GetClientExtraField(Guid ClientID, int Field) { throw new NotSupportedException(); }
         public List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName) { throw new NotSupportedException(); }
         public int GetPublishVersion(int brandID, int pkVersion) { throw new NotSupportedException(); }
+        public DateTime GetLockTime(Guid QuoteID) { throw new NotSupportedException(); }
+        public Guid UserID { get { throw new NotSupportedException(); } }
+        public Guid GetConfiguratorID(ConfiguratorTypes type) { throw new NotSupportedException(); }
+        public ZALDETIA.IDataAccess.QuoteLimitedInfo GetQuoteLimitedInfo(Guid QuoteID, bool LoadChildren) { throw new NotSupportedException(); }
     }
 
     internal static class Ui

@@ -53,7 +53,7 @@ namespace TormeVex.NameValue
                     {
                         continue;
                     }
-                    oTotals.DealerGrandTotal += oLineItem.DealerExtendedPrice;
+                    oTotals.DealerGrandTotal += Params.TwoStep ? oLineItem.TwoStepExtendedPrice : oLineItem.DealerExtendedPrice;
                     dCustomer += oLineItem.CustomerExtendedPrice;
                     oTotals.TotalListPrice += (Params.UseCustomerListPriceCodes ? oLineItem.CustomerListPrice : oLineItem.ListPrice) * oLineItem.Quantity;
                 }
@@ -65,7 +65,18 @@ namespace TormeVex.NameValue
                 dSurTax = (double)Params.TaxCode.SurTaxRate * (dLimit > 0 ? System.Math.Min(dCustomer, dLimit) : dCustomer);
             }
             oTotals.CustomerGrandTotal = dCustomer + Quote.TotalSalesTax + dSurTax + Quote.TotalFreightCharges;
+            oTotals.DealerGrandTotalWithoutDiscount = oTotals.DealerGrandTotal;
+            oTotals.CustomerGrandTotalWithoutDiscount = oTotals.CustomerGrandTotal;
             return oTotals;
+        }
+
+        /// <summary>
+        /// Puts the totals' dealer tax and charges on the quote. GetQuoteTotals takes them from the
+        /// quote itself (its sales tax and freight) and keeps no dealer tax of its own, so the quote
+        /// already holds them and nothing changes.
+        /// </summary>
+        public static void UpdateDealerTaxAndChargeTotalsOnQuote(TormeVex.Quotation.clsQuotation Quote, TormeVex.Quotation.QuotePricingTotals Totals)
+        {
         }
     }
 }

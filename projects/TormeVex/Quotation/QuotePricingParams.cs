@@ -5,5 +5,13 @@ namespace TormeVex.Quotation
     {
         public ClientTaxCode TaxCode { get; set; }
         public bool UseCustomerListPriceCodes { get; set; }
+        /// <summary>
+        /// Two-step pricing: TwoStep totals a two-step user's lines at their two-step prices (the
+        /// user is the dealer of such a line); UseTwoStepPrice and TwoStepUser say whose prices the
+        /// quote shows.
+        /// </summary>
+        public bool TwoStep { get; set; }
+        public bool UseTwoStepPrice { get; set; }
+        public bool TwoStepUser { get; set; }
     }
 }

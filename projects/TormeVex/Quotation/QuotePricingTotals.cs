@@ -10,6 +10,9 @@ namespace TormeVex.Quotation
         /// <summary>The customer extended prices of the quote's lines with the sales tax, surtax and freight.</summary>
         public double CustomerGrandTotal { get; set; }
         public double TotalListPrice { get; set; }
+        /// <summary>The grand totals before the quote's discounts, which GetQuoteTotals does not apply: the same as the totals.</summary>
+        public double DealerGrandTotalWithoutDiscount { get; set; }
+        public double CustomerGrandTotalWithoutDiscount { get; set; }
 
         /// <summary>
         /// The totals of a line item master's top-level lines that are not canceled: list price times

@@ -4,6 +4,7 @@ namespace TormeVex.Quotation
     public enum QuoteTypes
     {
         Standard = 0,
-        TwoStep
+        TwoStep,
+        Dealer
     }
 }

@@ -72,7 +72,7 @@ namespace TormeVex.Quotation
         public string DealerFreightTaxable { get; set; }
         public string DealerHandlingTaxable { get; set; }
         public string DealerMiscTaxable { get; set; }
-        public string SpecialOrderApprovalSaved { get; set; }
+        public bool SpecialOrderApprovalSaved { get; set; }
         public List<TormeVex.NameValue.DiscountCode> DiscountCodes { get; set; }
         public List<TormeVex.NameValue.clsNameValueVisible> PricingModifiers { get; set; }
 

@@ -80,7 +80,7 @@ namespace TormeVex.Quotation
         public QuoteWFInfo QuoteWFInfo { get; set; }
 
         public List<clsLineItemMaster> LineItemMasters { get; } = new List<clsLineItemMaster>();
-        public List<QuoteAttachmentBase> QuoteAttachments { get; } = new List<QuoteAttachmentBase>();
+        public QuoteAttachmentList QuoteAttachments { get; } = new QuoteAttachmentList();
         public QuoteRelationShipList ParentQuotes { get; set; } = new QuoteRelationShipList();
         public QuoteRelationShipList ChildQuotes { get; set; } = new QuoteRelationShipList();
         public CustomerPriceItemList CustomerPriceItems { get; set; } = new CustomerPriceItemList();

@@ -100,5 +100,21 @@ namespace ZALDETIA.RemoteDataAccess.sQuoteService
             versionDetails = (string[])results[2];
             return (ReturnCodes)results[0];
         }
+
+        [SoapDocumentMethod("http://tempuri.org/GetQuoteLastUpdated", RequestNamespace = "http://tempuri.org/", ResponseNamespace = "http://tempuri.org/", Use = SoapBindingUse.Literal, ParameterStyle = SoapParameterStyle.Wrapped)]
+        public ReturnCodes GetQuoteLastUpdated(System.Guid quoteID, ref System.DateTime lastUpdated)
+        {
+            object[] results = this.Invoke("GetQuoteLastUpdated", new object[] { quoteID, lastUpdated });
+            lastUpdated = (System.DateTime)results[1];
+            return (ReturnCodes)results[0];
+        }
+
+        [SoapDocumentMethod("http://tempuri.org/UploadQuote", RequestNamespace = "http://tempuri.org/", ResponseNamespace = "http://tempuri.org/", Use = SoapBindingUse.Literal, ParameterStyle = SoapParameterStyle.Wrapped)]
+        public ReturnCodes UploadQuote(System.Guid userID, string quoteSerialization, ref System.DateTime lastServerUpdate)
+        {
+            object[] results = this.Invoke("UploadQuote", new object[] { userID, quoteSerialization, lastServerUpdate });
+            lastServerUpdate = (System.DateTime)results[1];
+            return (ReturnCodes)results[0];
+        }
     }
 }

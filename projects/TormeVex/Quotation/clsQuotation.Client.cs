@@ -1,0 +1,59 @@
+using System;
+using System.Collections.Generic;
+
+namespace TormeVex.Quotation
+{
+    /// <summary>The members the quoting client (ParadigmPlus) and its quote operations use.</summary>
+    public partial class clsQuotation
+    {
+        /// <summary>The quote's totals before its discounts.</summary>
+        public double TotalDealerPriceWithoutDiscount { get; set; }
+        public double TotalCustomerPriceWithoutDiscount { get; set; }
+
+        /// <summary>The customer's discount on the quote: amount and percent of the total without it.</summary>
+        public double DiscountAmount { get; set; }
+        public double DiscountPercent { get; set; }
+
+        public void CalculateDiscountAmount()
+        {
+            DiscountAmount = TotalCustomerPriceWithoutDiscount - TotalCustomerPrice;
+        }
+
+        /// <summary>0 for a quote without a total.</summary>
+        public void CalculateDiscountPercent()
+        {
+            DiscountPercent = TotalCustomerPriceWithoutDiscount == 0 ? 0 : DiscountAmount * 100 / TotalCustomerPriceWithoutDiscount;
+        }
+
+        /// <summary>The serialization, with its lines only when IncludeLineItemMasters.</summary>
+        public string GetSerialization(bool IncludeLineItemMasters)
+        {
+            return GetSerialization(null, IncludeLineItemMasters);
+        }
+
+        /// <summary>
+        /// The serialization with the lines of those IDs (all lines for null), or with none when
+        /// IncludeLineItemMasters is false.
+        /// </summary>
+        public string GetSerialization(List<Guid> LineItemMasterIDs, bool IncludeLineItemMasters)
+        {
+            System.Xml.XmlDocument doc = new System.Xml.XmlDocument();
+            doc.LoadXml(GetSerialization());
+            foreach (System.Xml.XmlElement master in doc.DocumentElement.SelectNodes("LineItemMaster"))
+            {
+                Guid id;
+                if (!IncludeLineItemMasters || (LineItemMasterIDs != null && !(Guid.TryParse(master.GetAttribute("ID"), out id) && LineItemMasterIDs.Contains(id))))
+                {
+                    doc.DocumentElement.RemoveChild(master);
+                }
+            }
+            return doc.OuterXml;
+        }
+
+        /// <summary>How many removed lines wait to be deleted when the quote is saved.</summary>
+        public int LineItemMasterToDeleteCount()
+        {
+            return LineItemMasterListToDelete == null ? 0 : LineItemMasterListToDelete.Count;
+        }
+    }
+}
