@@ -25,7 +25,7 @@ namespace ZALDETIA.User
 
         /// <summary>
         /// Loads the user from its serialization: a &lt;User&gt; element whose children are the
-        /// user's fields (&lt;Manufacturer&gt;true&lt;/Manufacturer&gt;, &lt;SecurityXML&gt; with the rights
+        /// user's fields (&lt;UserID&gt;, &lt;Manufacturer&gt;true&lt;/Manufacturer&gt;, &lt;SecurityXML&gt; with the rights
         /// XML as text); fields that are absent keep their values.
         /// </summary>
         public void LoadSerialization(string xml)
@@ -37,6 +37,9 @@ namespace ZALDETIA.User
             {
                 switch (field.Name)
                 {
+                    case "UserID":
+                        UserID = new Guid(field.InnerText);
+                        break;
                     case "Manufacturer":
                         Manufacturer = XmlConvert.ToBoolean(field.InnerText);
                         break;

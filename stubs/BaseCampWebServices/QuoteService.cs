@@ -31,7 +31,7 @@ namespace BaseCampWebServices
                     if (oSignIn == null)
                         sResult = "BadUserNameOrPassword";
                     else
-                        Add(oReply, "userSerialization", "<User><Manufacturer>" + (oSignIn.GetAttribute("Manufacturer") == "true" ? "true" : "false")
+                        Add(oReply, "userSerialization", "<User>" + (oSignIn.HasAttribute("ID") ? "<UserID>" + oSignIn.GetAttribute("ID") + "</UserID>" : "") + "<Manufacturer>" + (oSignIn.GetAttribute("Manufacturer") == "true" ? "true" : "false")
                             + "</Manufacturer><SecurityXML>" + SecurityElement.Escape(Security(oSignIn["Security"])) + "</SecurityXML></User>");
                     break;
                 case "FillGroupsClass":

@@ -1,0 +1,109 @@
+using System;
+using System.Reflection;
+using System.Windows.Forms;
+using TormeVex;
+using TormeVex.Brands;
+using WeltaRia.ProgrammingPoints;
+using WeltaRia.WebCommon;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.User;
+
+namespace WeltaRia.ClientApplication
+{
+    /// <summary>
+    /// ParadigmPlus.exe, the quoting client. Base Camp's service starts it as
+    /// "ParadigmPlus.exe UserName Password CS" (cold start) or "ParadigmPlus.exe UserName Password
+    /// SyncInternalUsers" and waits for its exit code; a user starts it with the user name and password.
+    /// </summary>
+    public static class Program
+    {
+        [STAThread]
+        public static int Main(string[] args)
+        {
+            string sUserName = args.Length > 0 ? args[0] : string.Empty;
+            string sPassword = args.Length > 1 ? args[1] : string.Empty;
+            bool bQuiet = Array.IndexOf(args, "CS") > 1 || Array.IndexOf(args, "SyncInternalUsers") > 1;
+
+            LoginState eLoginState;
+            clsApplicationObject oAppObject = SignIn(new clsApplicationConfiguration(null), sUserName, sPassword, out eLoginState);
+            if (eLoginState != LoginState.Authenticated)
+            {
+                if (!bQuiet)
+                    MessageBox.Show("Sign-in failed: " + eLoginState, "ParadigmPlus", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return 1;
+            }
+
+            // The sync of the internal users is in no part: Base Camp's service logs the error code.
+            if (Array.IndexOf(args, "SyncInternalUsers") > 1)
+                return 1;
+
+            AProgrammingPoints oProgrammingPoints = LoadProgrammingPoints(oAppObject.AppConfig);
+            oProgrammingPoints.BeforeLaunchBraberen(new BeforeLaunchBraberenInfo(oAppObject));
+            if (bQuiet)
+                return 0;
+
+            Application.EnableVisualStyles();
+            Form1 oForm = new Form1(oAppObject, oProgrammingPoints);
+            oProgrammingPoints.AfterLaunchBraberen(new AfterLaunchBraberenInfo(oAppObject));
+            Application.Run(oForm);
+            return 0;
+        }
+
+        /// <summary>
+        /// Signs the user in at the quote service (its user, then its groups' security merged in) and
+        /// makes the application object over the local database and the server's data access;
+        /// null, with the reason in LoginState, when the service refuses the user or cannot be reached.
+        /// </summary>
+        public static clsApplicationObject SignIn(clsApplicationConfiguration AppConfig, string UserName, string Password, out LoginState LoginState)
+        {
+            clsUser oUser = new clsUser { UserName = UserName, Password = Password };
+            ZALDETIA.RemoteDataAccess.RemoteDataAccess oRemoteDataAccess = new ZALDETIA.RemoteDataAccess.RemoteDataAccess(AppConfig, oUser);
+
+            ReturnCodes eResult;
+            GroupList oGroups = new GroupList();
+            try
+            {
+                eResult = oRemoteDataAccess.FillUserClass();
+                if (eResult == ReturnCodes.Success)
+                    eResult = oRemoteDataAccess.FillGroupsClass(ref oGroups, oUser.UserID, null);
+            }
+            catch (System.Net.WebException)
+            {
+                eResult = ReturnCodes.NetworkProblems;
+            }
+            if (eResult != ReturnCodes.Success)
+            {
+                LoginState = eResult == ReturnCodes.NetworkProblems ? LoginState.ServerUnavailable : LoginState.BadUserNameOrPassword;
+                return null;
+            }
+            if (oGroups.Count > 0)
+                oUser.SecurityXML = new XMLMerger(oGroups[0].SecurityXML, oUser.SecurityXML).MergeXML();
+
+            clsApplicationObject oAppObject = new clsApplicationObject { AppConfig = AppConfig, User = oUser, RemoteDataAccess = oRemoteDataAccess, NetworkIsAvailable = true };
+            string sDatabase = AppConfig.LocalBrabeRenDatabase;
+            BrandDatabaseType eDatabaseType = ZALDETIA.LocalDataAccess.DBFactory.GetDataProviderType(sDatabase) == DataProviderType.SQLite ? BrandDatabaseType.SqlLite : BrandDatabaseType.Access;
+            oAppObject.LocalDataAccess = new ZALDETIA.LocalDataAccess.clsDataAccess(eDatabaseType, sDatabase, oAppObject.AppPath, oUser.UserID, AppConfig, new ZALDETIA.LocalDataAccess.CacheOptions());
+            oAppObject.DataAccess = oAppObject.LocalDataAccess;
+            if (!string.IsNullOrEmpty(AppConfig.SQLServerConnectionString))
+                oAppObject.CreateRemoteDataAccessSQL(true);
+            LoginState = LoginState.Authenticated;
+            return oAppObject;
+        }
+
+        /// <summary>
+        /// The customer's programming points: class ProgrammingPointClass of assembly
+        /// ProgrammingPointAssembly, else the default ones (WeltaRia.ProgrammingPoints.ProgrammingPoints
+        /// of assembly ProgrammingPoints).
+        /// </summary>
+        public static AProgrammingPoints LoadProgrammingPoints(clsApplicationConfiguration AppConfig)
+        {
+            string sAssembly = string.IsNullOrEmpty(AppConfig.ProgrammingPointAssembly) ? "ProgrammingPoints" : AppConfig.ProgrammingPointAssembly;
+            string sClassName = string.IsNullOrEmpty(AppConfig.ProgrammingPointClass) ? "WeltaRia.ProgrammingPoints.ProgrammingPoints" : AppConfig.ProgrammingPointClass;
+            AProgrammingPoints oProgrammingPoints = (AProgrammingPoints)Assembly.Load(sAssembly).CreateInstance(sClassName, true);
+            if (oProgrammingPoints == null)
+                throw new ApplicationException("Could not create Programming Point object " + sAssembly + "." + sClassName);
+            return oProgrammingPoints;
+        }
+    }
+}

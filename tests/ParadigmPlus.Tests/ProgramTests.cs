@@ -1,0 +1,127 @@
+using System;
+using System.Data.SQLite;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using TormeVex;
+using WeltaRia;
+using WeltaRia.ClientApplication;
+using WeltaRia.ProgrammingPoints;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
+
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace ParadigmPlus.Tests
+{
+    /// <summary>
+    /// Starts the client as Base Camp's service and a user do: its folder (this one) holds
+    /// BraberenIP.config, pointing the quote service at the web services' stand-in and naming the
+    /// programming points below, and the local database Braberen.mdb. The stand-in's data folder holds
+    /// the user demo (password s3cret) with its own and its group's security.
+    /// </summary>
+    public class ProgramTests : IDisposable
+    {
+        static readonly string ProgramFolder = Path.GetDirectoryName(typeof(ProgramTests).Assembly.Location);
+        readonly string m_sData = Path.Combine(Path.GetTempPath(), "paradigmplus-webservices-" + Guid.NewGuid().ToString("N"));
+        readonly Guid m_gUser = Guid.NewGuid();
+        readonly HttpListener m_oServer;
+
+        public ProgramTests()
+        {
+            TcpListener free = new TcpListener(IPAddress.Loopback, 0);
+            free.Start();
+            int port = ((IPEndPoint)free.LocalEndpoint).Port;
+            free.Stop();
+            Directory.CreateDirectory(m_sData);
+            m_oServer = new BaseCampWebServices.Program(m_sData).Start("http://127.0.0.1:" + port + "/");
+            File.WriteAllText(Path.Combine(m_sData, "Users.xml"), "<Users><User Name=\"demo\" Password=\"s3cret\" ID=\"" + m_gUser + "\">"
+                + "<Security><ZALDETIASecurity><OwnQuotes value=\"1\" /></ZALDETIASecurity></Security>"
+                + "<Group Name=\"Sales\"><ZALDETIASecurity><CopyQuotes value=\"1\" /></ZALDETIASecurity></Group></User></Users>");
+            File.WriteAllText(Path.Combine(ProgramFolder, "BraberenIP.config"), "<config><servers RemoteServer1=\"http://127.0.0.1:" + port
+                + "\" QuoteService=\"/QuoteService.asmx\" /><settings ApplicationName=\"Quotes\" ProgrammingPointAssembly=\"ParadigmPlus.Tests\" "
+                + "ProgrammingPointClass=\"ParadigmPlus.Tests.LaunchRecorder\" AllowUsageAsVendorSystem=\"true\" /></config>");
+            File.WriteAllText(Path.Combine(ProgramFolder, "FENMERO_App.ver"), "3.5.1.0");
+            string sDatabase = Path.Combine(ProgramFolder, "Braberen.mdb");
+            if (!File.Exists(sDatabase))
+            {
+                using (SQLiteConnection connection = new SQLiteConnection("Data Source=" + sDatabase))
+                {
+                    connection.Open();
+                    new SQLiteCommand("PRAGMA user_version = 1", connection).ExecuteNonQuery();
+                }
+            }
+            LaunchRecorder.SignedInUser = Guid.Empty;
+        }
+
+        public void Dispose()
+        {
+            m_oServer.Close();
+            File.Delete(Path.Combine(ProgramFolder, "BraberenIP.config"));
+            Directory.Delete(m_sData, true);
+        }
+
+        [Fact]
+        public void ColdStartSignsInAndRunsTheConfiguredProgrammingPoints()
+        {
+            Assert.Equal(0, Program.Main(new[] { "demo", "s3cret", "CS" }));
+            Assert.Equal(m_gUser, LaunchRecorder.SignedInUser);
+            Assert.True(LaunchRecorder.Security.Contains("OwnQuotes") && LaunchRecorder.Security.Contains("CopyQuotes"));
+        }
+
+        [Fact]
+        public void AWrongPasswordIsRefused()
+        {
+            Assert.Equal(1, Program.Main(new[] { "demo", "wrong", "CS" }));
+            LoginState eState;
+            Assert.Null(Program.SignIn(new clsApplicationConfiguration(null), "demo", "wrong", out eState));
+            Assert.Equal(LoginState.BadUserNameOrPassword, eState);
+            Assert.Equal(Guid.Empty, LaunchRecorder.SignedInUser);
+        }
+
+        [Fact]
+        public void AnUnreachableServerIsReported()
+        {
+            m_oServer.Close();
+            LoginState eState;
+            Assert.Null(Program.SignIn(new clsApplicationConfiguration(null), "demo", "s3cret", out eState));
+            Assert.Equal(LoginState.ServerUnavailable, eState);
+        }
+
+        [Fact]
+        public void Form1ShowsAndAVendorSystemDrivesItOverTcp()
+        {
+            LoginState eState;
+            clsApplicationObject oAppObject = Program.SignIn(new clsApplicationConfiguration(null), "demo", "s3cret", out eState);
+            using (Form1 oForm = new Form1(oAppObject, Program.LoadProgrammingPoints(oAppObject.AppConfig)))
+            {
+                oForm.Show();
+                Assert.Equal("Quotes", oForm.Text);
+                string sPort = File.ReadAllText(Path.Combine(ProgramFolder, oAppObject.VendorModePortFile)).Trim();
+                IVendorRemoteInterface oVendor = (IVendorRemoteInterface)Activator.GetObject(typeof(IVendorRemoteInterface), "tcp://localhost:" + sPort + "/VendorSystem");
+                Assert.True(oVendor.IsAlive());
+                Assert.Equal("3.5.1.0", oVendor.GetVersion());
+
+                oAppObject.NetworkIsAvailable = false;
+                string sOutput;
+                Assert.False(oVendor.RunFunction("<QuoteInputData Action=\"GetQuoteByID\" QuoteID=\"" + Guid.NewGuid() + "\" />", out sOutput));
+                Assert.Contains("cannot be downloaded without a network connection", oVendor.RemoteErrorMessages);
+                oForm.Close();
+            }
+        }
+    }
+
+    /// <summary>The programming points the configuration names: they keep who was signed in at launch.</summary>
+    public class LaunchRecorder : AProgrammingPoints
+    {
+        public static Guid SignedInUser;
+        public static string Security;
+
+        public override void BeforeLaunchBraberen(BeforeLaunchBraberenInfo launchInfo)
+        {
+            SignedInUser = launchInfo.AppObject.User.UserID;
+            Security = launchInfo.AppObject.User.SecurityXML;
+        }
+    }
+}
