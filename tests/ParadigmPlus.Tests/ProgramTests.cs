@@ -4,6 +4,7 @@ using System.IO;
 using System.Net;
 using System.Net.Sockets;
 using TormeVex;
+using TormeVex.Quotation;
 using WeltaRia;
 using WeltaRia.ClientApplication;
 using WeltaRia.ProgrammingPoints;
@@ -34,7 +35,7 @@ namespace ParadigmPlus.Tests
             free.Start();
             int port = ((IPEndPoint)free.LocalEndpoint).Port;
             free.Stop();
-            Directory.CreateDirectory(m_sData);
+            Directory.CreateDirectory(Path.Combine(m_sData, "Quotes"));
             m_oServer = new BaseCampWebServices.Program(m_sData).Start("http://127.0.0.1:" + port + "/");
             File.WriteAllText(Path.Combine(m_sData, "Users.xml"), "<Users><User Name=\"demo\" Password=\"s3cret\" ID=\"" + m_gUser + "\">"
                 + "<Security><ZALDETIASecurity><OwnQuotes value=\"1\" /></ZALDETIASecurity></Security>"
@@ -103,8 +104,16 @@ namespace ParadigmPlus.Tests
                 Assert.True(oVendor.IsAlive());
                 Assert.Equal("3.5.1.0", oVendor.GetVersion());
 
-                oAppObject.NetworkIsAvailable = false;
+                // A quote the user changed on this machine goes to the server before the vendor gets it.
+                clsQuotation oQuote = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house" };
+                Assert.True(oAppObject.LocalDataAccess.AddSmartQuote(oQuote, m_gUser, false, LocalQuoteDirtyBit.Changed));
                 string sOutput;
+                oVendor.RunFunction("<QuoteInputData Action=\"GetQuoteByID\" QuoteID=\"" + oQuote.QuotationID + "\" />", out sOutput);
+                Assert.Contains("Lake house", File.ReadAllText(Path.Combine(m_sData, "Quotes", oQuote.QuotationID + ".xml")));
+                Assert.Equal(LocalQuoteDirtyBit.ZALDETIASync, oAppObject.LocalDataAccess.GetQuoteDirtyBit(oQuote.QuotationID));
+                File.Delete(Path.Combine(ProgramFolder, oQuote.QuotationID.ToString()));
+
+                oAppObject.NetworkIsAvailable = false;
                 Assert.False(oVendor.RunFunction("<QuoteInputData Action=\"GetQuoteByID\" QuoteID=\"" + Guid.NewGuid() + "\" />", out sOutput));
                 Assert.Contains("cannot be downloaded without a network connection", oVendor.RemoteErrorMessages);
                 oForm.Close();
