@@ -255,7 +255,7 @@ namespace WeltaRia.ClientApplication
 
                 // Attributes are treated as changed only when vendor-independent pricing changes
                 // are always allowed.
-                var changedAttributes = AppObject.AppConfig.AllowVendorIndependentPricingChanges == AllowVendorIndependentPricingChanges.Always;
+                var changedAttributes = AppObject.AppConfig.AllowVendorIndependentPricingChanges == AllowVendorIndependentPricingChanges.Always_Allowed;
                 newQuote.ResetLIMFieldsForCopy(removeSpecialOrderApproval, AppObject.AppConfig.PKSetsSpecialOrderPrice, changedAttributes, removeBOM);
                 UpdateQuotePricing(newQuote);
                 // The header is refreshed again only when header XML exists.
