@@ -486,6 +486,7 @@ namespace TormeVex
         UnitConfigurator,
         Unit,
         WebToPrint,
+        Unitary,
     }
 
     public enum ContactShippingRequiredField

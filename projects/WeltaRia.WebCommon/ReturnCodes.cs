@@ -32,6 +32,7 @@ namespace WeltaRia.WebCommon
         NoRecordsFound,
         ConcurrencyViolation,
         ItemNotFound,
+        Success_QueryFound,
         KeyExchangeSuccess = Success,
         SUCCESSFUL = Success,
     }
