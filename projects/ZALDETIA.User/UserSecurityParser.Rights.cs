@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Text;
 using System.Xml;
 
-namespace ZALDETIA.UserManagement
+namespace ZALDETIA.User
 {
     /// <summary>One right of a security XML: the element's name and its value attribute.</summary>
     public class SecurityAttribute
@@ -25,17 +25,9 @@ namespace ZALDETIA.UserManagement
         public string ConfiguratorNameValueXML { get; set; }
     }
 
-    /// <summary>
-    /// Reads a security XML into its rights and writes them back. The members ZALDETIA.User's
-    /// parser of the same name lacks; it answers ValidateSecurity.
-    /// </summary>
-    public static class UserSecurityParser
+    /// <summary>Reads a security XML into its rights and writes them back.</summary>
+    public static partial class UserSecurityParser
     {
-        public static bool ValidateSecurity(string securityXML, string securitySetting)
-        {
-            return ZALDETIA.User.UserSecurityParser.ValidateSecurity(securityXML, securitySetting);
-        }
-
         /// <summary>
         /// The rights of the XML (none for a null or empty one); an element whose first attribute
         /// is not a number is dropped. Only a user's Configurators and ConfiguratorNameValues
