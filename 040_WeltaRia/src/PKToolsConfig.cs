@@ -29,6 +29,7 @@ namespace WeltaRia
             ParadigmPlus = 6,
             BUSINESS_LOGIC = 7,
             PKTestHarness = TestHarness,
+            PKToolsEditor = Editor,
             BomGenerator = BOMGenerator,
         }
 

@@ -1,0 +1,114 @@
+using System;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+using TormeVex.Credentials;
+using WeltaRia;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.Autoloader.sSecureServices;
+using ZALDETIA.User;
+
+namespace WeltaRiaEditor
+{
+    /// <summary>
+    /// The start the PK tools share (editor, BOM Generator, test harness): the checks before the
+    /// main window, the tool's configuration, the sign-in and the app object. Every message is the
+    /// text its caller hands in.
+    /// </summary>
+    public static class PKToolsStartupHelper
+    {
+        /// <summary>
+        /// Returns true with the tool's configuration and the signed-in app object when the main
+        /// window may open; false, after its message, when the program is not run from its client
+        /// folder, the Autoloader is updating that folder, or the terminal-services startup fails.
+        /// The user name and password are the first two arguments, or come through the credentials
+        /// pipe when the entry class carries [SupportIPCCredentials]; a refused sign-in throws.
+        /// </summary>
+        public static bool BeforeMainForm(string[] args, PKToolsConfig.PKTools tool, Func<PKToolsConfig, CultureInfo> selectCulture,
+            string mustRunFromClientDirectory, string waitForAutoloader, string runningTerminalServicesStartupProcessing,
+            string terminalServicesStartupFailureMessage, string applicationName,
+            out PKToolsConfig config, out clsApplicationObject appObject)
+        {
+            config = null;
+            appObject = null;
+            string appPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar);
+
+            // The tools load their files from the working folder, which has to be the client folder
+            // they are installed in.
+            if (!string.Equals(Path.GetFullPath(Directory.GetCurrentDirectory()).TrimEnd(Path.DirectorySeparatorChar), appPath, StringComparison.OrdinalIgnoreCase))
+            {
+                MessageBox.Show(mustRunFromClientDirectory, applicationName);
+                return false;
+            }
+
+            string conflictingProcess = null;
+            if (TerminalServicesStartup.IsAutoloaderRunning(ref conflictingProcess))
+            {
+                MessageBox.Show(waitForAutoloader, applicationName);
+                return false;
+            }
+
+            config = new PKToolsConfig(tool, appPath);
+            config.LoadConfiguration();
+            CultureInfo culture = selectCulture == null ? null : selectCulture(config);
+            if (culture != null)
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+                Thread.CurrentThread.CurrentUICulture = culture;
+                config.LoadLocalizedConfiguration(culture.Name);
+            }
+
+            clsApplicationConfiguration appConfig = new clsApplicationConfiguration(appPath);
+            clsUser user = SignIn(args, appConfig);
+            appObject = new clsApplicationObject { AppPath = appPath, AppConfig = appConfig, User = user };
+
+            if (!TerminalServicesStartup.DoTerminalServicesStartupProcessing(new TerminalServicesStartup.TerminalServicesStartupParameters(appObject, null),
+                    runningTerminalServicesStartupProcessing, applicationName))
+            {
+                MessageBox.Show(terminalServicesStartupFailureMessage, applicationName);
+                return false;
+            }
+            return true;
+        }
+
+        /// <summary>
+        /// Reports what stopped the start: nothing for a cancelled start ("Cancel"), the missing
+        /// Autoloader message when the Autoloader check could not be made, else the error's text.
+        /// </summary>
+        public static void HandleStartupException(Exception ex, PKToolsConfig.PKTools tool, string waitForAutoloader, string missingAutoloader, string applicationName)
+        {
+            if (ex.Message == "Cancel")
+                return;
+            MessageBox.Show(ex.Message == "DiagnosticsError" ? missingAutoloader : ex.Message, applicationName);
+        }
+
+        /// <summary>
+        /// Signs the user in at the client's secure service (RemoteServer1 + SecureService) and
+        /// returns the user it names.
+        /// </summary>
+        private static clsUser SignIn(string[] args, clsApplicationConfiguration appConfig)
+        {
+            string userName = args.Length > 0 ? args[0] : string.Empty;
+            string password = args.Length > 1 ? args[1] : string.Empty;
+            MethodInfo entry = Assembly.GetEntryAssembly()?.EntryPoint;
+            string server = args.Select(a => a.Trim().ToLower()).FirstOrDefault(a => a.StartsWith(NamedPipesCredentialsExchangeServer.CommandLineParamName));
+            if (server != null && entry != null && entry.DeclaringType.IsDefined(typeof(SupportIPCCredentialsAttribute), false))
+            {
+                UserInfo credentials = new NamedPipesCredentialsExchangeClient().ReadData(server.Substring(NamedPipesCredentialsExchangeServer.CommandLineParamName.Length), 10000);
+                userName = credentials.UserName;
+                password = credentials.Password;
+            }
+
+            SecureServices services = new SecureServices { Url = appConfig.RemoteServer1 + appConfig.SecureService };
+            Guid userID;
+            string sessionID;
+            if (!services.AuthenticateUserSimple(userName, password, out userID, out sessionID))
+                throw new UnauthorizedAccessException("The user name or password is not valid.");
+            return new clsUser { UserID = userID, UserName = userName, Password = password };
+        }
+    }
+}
