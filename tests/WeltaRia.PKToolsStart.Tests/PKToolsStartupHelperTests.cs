@@ -1,0 +1,93 @@
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using System.IO;
+using System.Net;
+using Xunit;
+using WeltaRia;
+using WeltaRiaEditor;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
+
+namespace WeltaRia.PKToolsStart.Tests
+{
+    /// <summary>
+    /// The PK tools' shared start as its callers (239's editor, 015's BOM Generator, 272's test
+    /// harness) call it: the client folder is this test's folder, its secure service a local
+    /// stand-in of the SOAP service.
+    /// </summary>
+    public class PKToolsStartupHelperTests : IDisposable
+    {
+        private readonly string m_sApp = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar);
+        private readonly string m_sCurrent = Directory.GetCurrentDirectory();
+        private readonly List<string> m_lRequests = new List<string>();
+        private HttpListener m_oService;
+
+        public void Dispose()
+        {
+            Directory.SetCurrentDirectory(m_sCurrent);
+            File.Delete(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName));
+            m_oService?.Stop();
+        }
+
+        /// <summary>Runs the start from the client folder against a secure service that answers with the given result.</summary>
+        private bool Start(string[] args, PKToolsConfig.PKTools tool, Func<PKToolsConfig, CultureInfo> selectCulture, string signInResult, Guid userID,
+            out PKToolsConfig config, out clsApplicationObject appObject)
+        {
+            int port = SoapService.Start(m_lRequests, "<AuthenticateUserSimpleResponse xmlns=\"http://tempuri.org/\"><AuthenticateUserSimpleResult>" + signInResult
+                + "</AuthenticateUserSimpleResult><userID>" + userID + "</userID><sessionID>s1</sessionID></AuthenticateUserSimpleResponse>", out m_oService);
+            File.WriteAllText(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName),
+                "<Configuration RemoteServer1=\"http://127.0.0.1:" + port + "\" SecureService=\"/SecureServices.asmx\" />");
+            Directory.SetCurrentDirectory(m_sApp);
+            return PKToolsStartupHelper.BeforeMainForm(args, tool, selectCulture, "Run it from the client folder.", "Wait for the Autoloader.",
+                "Preparing your profile", "Terminal services failed.", "PK Test Harness", out config, out appObject);
+        }
+
+        [Fact]
+        public void StartSignsInAndCreatesTheAppObject()
+        {
+            Guid userID = Guid.NewGuid();
+            PKToolsConfig offered = null;
+            PKToolsConfig config;
+            clsApplicationObject appObject;
+            Assert.True(Start(new[] { "demo", "secret", "", "5" }, PKToolsConfig.PKTools.PKTestHarness, c => { offered = c; return null; }, "true", userID, out config, out appObject));
+
+            Assert.Equal(PKToolsConfig.PKTools.PKTestHarness, config.ApplicationType);
+            Assert.Same(config, offered);
+            Assert.Equal(userID, appObject.User.UserID);
+            Assert.Equal("demo", appObject.User.UserName);
+            Assert.Equal(m_sApp, appObject.AppPath);
+            Assert.Contains("<userName>demo</userName>", m_lRequests[0]);
+            Assert.Contains("<password>secret</password>", m_lRequests[0]);
+        }
+
+        [Fact]
+        public void StartOutsideTheClientFolderOnlySaysSo()
+        {
+            Directory.SetCurrentDirectory(Path.GetTempPath());
+            bool started = true;
+            PKToolsConfig config = null;
+            clsApplicationObject appObject = null;
+            string message = MessageBoxCloser.Run(() => started = PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKToolsEditor, null,
+                "Run it from the client folder.", "Wait for the Autoloader.", "Preparing your profile", "Terminal services failed.", "PK Tools Editor", out config, out appObject));
+
+            Assert.False(started);
+            Assert.Equal("Run it from the client folder.", message);
+            Assert.Null(config);
+            Assert.Null(appObject);
+        }
+
+        [Fact]
+        public void RefusedSignInIsReportedAndCancelIsQuiet()
+        {
+            PKToolsConfig config;
+            clsApplicationObject appObject;
+            Exception refused = Assert.ThrowsAny<Exception>(() => Start(new[] { "demo", "wrong" }, PKToolsConfig.PKTools.BOMGenerator, null, "false", Guid.Empty, out config, out appObject));
+
+            Assert.Equal(refused.Message, MessageBoxCloser.Run(() => PKToolsStartupHelper.HandleStartupException(refused, PKToolsConfig.PKTools.BOMGenerator,
+                "Wait for the Autoloader.", "The Autoloader is missing.", "BOM Generator")));
+            Assert.Null(MessageBoxCloser.Run(() => PKToolsStartupHelper.HandleStartupException(new Exception("Cancel"), PKToolsConfig.PKTools.BOMGenerator,
+                "Wait for the Autoloader.", "The Autoloader is missing.", "BOM Generator")));
+        }
+    }
+}
