@@ -23,8 +23,9 @@ namespace WeltaRiaEditor
     {
         /// <summary>
         /// Returns true with the tool's configuration and the signed-in app object when the main
-        /// window may open; false, after its message, when the program is not run from its client
-        /// folder, the Autoloader is updating that folder, or the terminal-services startup fails.
+        /// window may open; false, after its message, when the program's folder is not a client
+        /// folder (no local Braberen database), the Autoloader is updating it, or the
+        /// terminal-services startup fails.
         /// The user name and password are the first two arguments, or come through the credentials
         /// pipe when the entry class carries [SupportIPCCredentials]; a refused sign-in throws.
         /// </summary>
@@ -33,13 +34,12 @@ namespace WeltaRiaEditor
             string terminalServicesStartupFailureMessage, string applicationName,
             out PKToolsConfig config, out clsApplicationObject appObject)
         {
-            config = null;
             appObject = null;
-            string appPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar);
+            config = new PKToolsConfig(tool);
+            config.LoadConfiguration();
 
-            // The tools load their files from the working folder, which has to be the client folder
-            // they are installed in.
-            if (!string.Equals(Path.GetFullPath(Directory.GetCurrentDirectory()).TrimEnd(Path.DirectorySeparatorChar), appPath, StringComparison.OrdinalIgnoreCase))
+            // A client folder holds the local Braberen database the configuration points at.
+            if (!File.Exists(config.LocalBrabeRenDatabase))
             {
                 MessageBox.Show(mustRunFromClientDirectory, applicationName);
                 return false;
@@ -52,8 +52,6 @@ namespace WeltaRiaEditor
                 return false;
             }
 
-            config = new PKToolsConfig(tool, appPath);
-            config.LoadConfiguration();
             CultureInfo culture = selectCulture == null ? null : selectCulture(config);
             if (culture != null)
             {
@@ -62,6 +60,7 @@ namespace WeltaRiaEditor
                 config.LoadLocalizedConfiguration(culture.Name);
             }
 
+            string appPath = config.ApplicationPath;
             clsApplicationConfiguration appConfig = new clsApplicationConfiguration(appPath);
             clsUser user = SignIn(args, appConfig);
             appObject = new clsApplicationObject { AppPath = appPath, AppConfig = appConfig, User = user };

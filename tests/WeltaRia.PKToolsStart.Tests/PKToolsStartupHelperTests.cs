@@ -13,24 +13,23 @@ namespace WeltaRia.PKToolsStart.Tests
 {
     /// <summary>
     /// The PK tools' shared start as its callers (239's editor, 015's BOM Generator, 272's test
-    /// harness) call it: the client folder is this test's folder, its secure service a local
-    /// stand-in of the SOAP service.
+    /// harness) call it: the program's folder is this test's folder, a client folder once it holds
+    /// a local Braberen database; its secure service is a local stand-in of the SOAP service.
     /// </summary>
     public class PKToolsStartupHelperTests : IDisposable
     {
         private readonly string m_sApp = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar);
-        private readonly string m_sCurrent = Directory.GetCurrentDirectory();
         private readonly List<string> m_lRequests = new List<string>();
         private HttpListener m_oService;
 
         public void Dispose()
         {
-            Directory.SetCurrentDirectory(m_sCurrent);
             File.Delete(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName));
+            File.Delete(Path.Combine(m_sApp, "Braberen.sdf"));
             m_oService?.Stop();
         }
 
-        /// <summary>Runs the start from the client folder against a secure service that answers with the given result.</summary>
+        /// <summary>Runs the start in a client folder against a secure service that answers with the given result.</summary>
         private bool Start(string[] args, PKToolsConfig.PKTools tool, Func<PKToolsConfig, CultureInfo> selectCulture, string signInResult, Guid userID,
             out PKToolsConfig config, out clsApplicationObject appObject)
         {
@@ -38,7 +37,7 @@ namespace WeltaRia.PKToolsStart.Tests
                 + "</AuthenticateUserSimpleResult><userID>" + userID + "</userID><sessionID>s1</sessionID></AuthenticateUserSimpleResponse>", out m_oService);
             File.WriteAllText(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName),
                 "<Configuration RemoteServer1=\"http://127.0.0.1:" + port + "\" SecureService=\"/SecureServices.asmx\" />");
-            Directory.SetCurrentDirectory(m_sApp);
+            File.WriteAllText(Path.Combine(m_sApp, "Braberen.sdf"), string.Empty);
             return PKToolsStartupHelper.BeforeMainForm(args, tool, selectCulture, "Run it from the client folder.", "Wait for the Autoloader.",
                 "Preparing your profile", "Terminal services failed.", "PK Test Harness", out config, out appObject);
         }
@@ -62,9 +61,8 @@ namespace WeltaRia.PKToolsStart.Tests
         }
 
         [Fact]
-        public void StartOutsideTheClientFolderOnlySaysSo()
+        public void StartOutsideAClientFolderOnlySaysSo()
         {
-            Directory.SetCurrentDirectory(Path.GetTempPath());
             bool started = true;
             PKToolsConfig config = null;
             clsApplicationObject appObject = null;
@@ -73,7 +71,6 @@ namespace WeltaRia.PKToolsStart.Tests
 
             Assert.False(started);
             Assert.Equal("Run it from the client folder.", message);
-            Assert.Null(config);
             Assert.Null(appObject);
         }
 
