@@ -242,15 +242,15 @@ namespace ZALDETIA.ApplicationObject
 
             foreach (Process localProcess in processes)
             {
-                if (string.Equals(localProcess.ProcessName, processName, StringComparison.OrdinalIgnoreCase))
+                string path = null;
                 {
-                    string path = null;
                     try
                     {                        
                         // Reading MainModule can throw for processes in other sessions or at a
-                        // higher privilege level. Those processes are skipped rather than failing
-                        // the whole scan.
-                        path = localProcess.MainModule.FileName;
+                        // higher privilege level, and ProcessName for one that has exited since the
+                        // list was taken. Those processes are skipped rather than failing the whole scan.
+                        if (string.Equals(localProcess.ProcessName, processName, StringComparison.OrdinalIgnoreCase))
+                            path = localProcess.MainModule.FileName;
                     }
                     catch
                     { }                    
