@@ -1,0 +1,95 @@
+using System;
+using System.Collections.Generic;
+using System.Windows.Forms;
+using ZALDETIA.ApplicationObject;
+
+namespace ZALDETIA.SchedulerNET
+{
+    /// <summary>
+    /// The scheduler's main window, which no part holds: one menu entry per top-level screen (those
+    /// no other screen opens), grouped by area. An entry makes its screen and sets it up through the
+    /// screen's own Initialize; a user control then fills the window, a form opens beside it. The
+    /// screens reach everything else themselves.
+    /// </summary>
+    public class FormScheduler : Form
+    {
+        private readonly clsApplicationObject m_oAppObject;
+        private readonly BaseDataAccess m_oDataAccess;
+        private readonly SchedulerConfiguration m_oConfig;
+        private readonly MenuStrip menuScreens = new MenuStrip();
+        private readonly Panel panelScreen = new Panel { Dock = DockStyle.Fill };
+        private readonly Dictionary<string, Func<Control>> m_oScreens = new Dictionary<string, Func<Control>>();
+
+        public FormScheduler(clsApplicationObject AppObject, BaseDataAccess DataAccess, SchedulerConfiguration Config)
+        {
+            m_oAppObject = AppObject;
+            m_oDataAccess = DataAccess;
+            m_oConfig = Config;
+            Text = Config.GetApplicationName + " - " + AppObject.User.UserName;
+            if (AppObject.AppConfig.ApplicationIconActual != null)
+                Icon = AppObject.AppConfig.ApplicationIconActual;
+            Size = new System.Drawing.Size(1200, 800);
+            Controls.Add(panelScreen);
+            Controls.Add(menuScreens);
+            MainMenuStrip = menuScreens;
+
+            AddScreen("Schedules", "Monitor Complete Queue", () => { FormMonitorCompleteQueue form = new FormMonitorCompleteQueue(); form.Initialize(m_oDataAccess); return form; });
+            AddScreen("Purchasing", "Landed Cost Templates", () => { FormLandedCostTemplates form = new FormLandedCostTemplates(); form.Initialize(m_oDataAccess, m_oAppObject, Icon); return form; });
+        }
+
+        /// <summary>The entries, as "area/screen".</summary>
+        public IEnumerable<string> Screens
+        {
+            get { return m_oScreens.Keys; }
+        }
+
+        /// <summary>The user control the window shows, if any.</summary>
+        public Control CurrentScreen
+        {
+            get { return panelScreen.Controls.Count > 0 ? panelScreen.Controls[0] : null; }
+        }
+
+        private void AddScreen(string Area, string Name, Func<Control> Create)
+        {
+            ToolStripMenuItem area = null;
+            foreach (ToolStripMenuItem item in menuScreens.Items)
+                if (item.Text == Area)
+                    area = item;
+            if (area == null)
+                menuScreens.Items.Add(area = new ToolStripMenuItem(Area));
+            string key = Area + "/" + Name;
+            m_oScreens.Add(key, Create);
+            area.DropDownItems.Add(Name, null, (sender, e) => OpenScreen(key));
+        }
+
+        /// <summary>Makes and initializes the screen of an entry and shows it; returns it.</summary>
+        public Control OpenScreen(string Key)
+        {
+            Control screen;
+            try
+            {
+                Cursor = Cursors.WaitCursor;
+                screen = m_oScreens[Key]();
+            }
+            finally
+            {
+                Cursor = Cursors.Default;
+            }
+            Form form = screen as Form;
+            if (form != null)
+            {
+                form.Show(this);
+            }
+            else
+            {
+                foreach (Control old in panelScreen.Controls)
+                    old.Dispose();
+                panelScreen.Controls.Clear();
+                screen.Dock = DockStyle.Fill;
+                panelScreen.Controls.Add(screen);
+                Text = m_oConfig.GetApplicationName + " - " + Key.Substring(Key.IndexOf('/') + 1);
+            }
+            return screen;
+        }
+    }
+}
