@@ -9,14 +9,18 @@ namespace TormeVex
     public enum AccessoryManagementType
     {
         AccessoryManagement = 0,
-        LineItemManagedAccessoryInformation = 1
+        LineItemManagedAccessoryInformation = 1,
+        Manual,
+        Automatic,
     }
 
     public enum ActiveReportLayoutType
     {
         ActiveReportsTwo = 0,
 
-        ActiveReportsNine = 1
+        ActiveReportsNine = 1,
+        Default,
+        Responsive,
     }
 
     public enum AdditionalDisplayRows
@@ -88,7 +92,14 @@ namespace TormeVex
         ArchiveCalnovio = 3,
         ArchiveTrackpoint = 4,
         Calnovio = 5,
-        Trackpoint = 6
+        Trackpoint = 6,
+        eFENMEROArchive,
+        eArchiveQuote,
+        eArchiveScans,
+        eArchiveProductStructure,
+        eActiveQuote,
+        eActiveScans,
+        eSubProductStructures,
     }
     public enum ArchiveRecordCountSource
     {
@@ -291,7 +302,10 @@ namespace TormeVex
         All = 0,
         Active = 1,
         Inactive = 2,
-        NonDeleted = 3
+        NonDeleted = 3,
+        ActiveInactive,
+        ActiveOnly,
+        InactiveOnly,
     }
 
     /// <summary>
@@ -315,7 +329,18 @@ namespace TormeVex
         /// None is a real bit (2048), not 0, so testing for it with HasFlag or equality needs that
         /// bit set; a value of 0 means no flags at all.
         /// </summary>
-        None = 1 << 11 // 2048
+        None = 1 << 11, // 2048
+        ClientGroupImportLog = 1 << 12, // 4096
+        GroupNameUpdated = RenamedGroup,
+        GroupTypeUpdated = ChangedGroupType,
+        ExcludeFromVendorExportChanged = ChangedExcludeFromVendor,
+        GroupRestoredForm = AddedBackGroup,
+        GroupDeleted = DeletedGroup,
+        ChildGroupCreated = AddedHierarchyNode,
+        ChildGroupRemoved = DeletedHierarchyNode,
+        StoreAdded = AddedStore,
+        StoreRemoved = DeletedStore,
+        VersionChanged = ChangedGroupVersion,
     }
 
     public enum ClientNoteDefaultingAction
@@ -327,7 +352,9 @@ namespace TormeVex
     public enum ClientNoteTypes
     {
         Normal = 0,
-        Warning = 1
+        Warning = 1,
+        Loss,
+        Win,
     }
 
     public enum ClientTaxCodeGroups
@@ -349,7 +376,9 @@ namespace TormeVex
         Compress = 0,
         Zip = 1,
         StreamingGzip = 2,
-        None = 3
+        None = 3,
+        SharpZipLib,
+        EnabledButNotUsed,
     }
 
 
@@ -403,6 +432,12 @@ namespace TormeVex
         ReadOnly = 18,
         ProductConfigurator360 = 19,
         ChargeLine = 20,
+        UnIdentifiedUnit,
+        PK,
+        MainPriceKit,
+        UnitConfigurator,
+        Unit,
+        WebToPrint,
     }
 
     public enum ContactShippingRequiredField
@@ -441,7 +476,9 @@ namespace TormeVex
     public enum CurrencyCodeTypes
     {
         USD = 0,
-        CDN = 1
+        CDN = 1,
+        USDollar,
+        CanadianDollar,
     }
 
     [System.Flags]
@@ -456,7 +493,11 @@ namespace TormeVex
         /// <summary>
         /// All = ~0 sets every bit (-1), so it also covers any flag added later.
         /// </summary>
-        All = ~0  //~0 is complement of 0 (all bits set)
+        All = ~0, //~0 is complement of 0 (all bits set)
+        ConfiguratorVersion,
+        PKVersion,
+        BrandFilteredPKVersion,
+        WorkingPath,
     }
 
     [System.Flags]
@@ -512,7 +553,17 @@ namespace TormeVex
         LineItemsIdentity = 1,
         LineItemPriceMods = 2,
         LineItemCustomerPriceMods = 3,
-        MD5Hash = 4
+        MD5Hash = 4,
+        ExtendedPricing,
+        CustomerIntegration,
+        LineItemIDInt,
+        LineItems,
+        ConvertLineItemIntToGuid,
+        ConvertPriceModsToGuids,
+        ConvertCustomerPriceModsToGuids,
+        DiscountAmount,
+        MarginAmount,
+        AppliedPromotions,
     }
 
     public enum DelayedReleaseStatus
@@ -531,6 +582,13 @@ namespace TormeVex
     {
         DiscountCodes,
         CustomerListPriceCodes,
+        CompanyDiscounts,
+        Quoting,
+        Retail,
+        Standard,
+        CustomerList,
+        DiscountCode,
+        DiscountCodesAndPriceMatrixCodes,
     }
     
     public enum DiscountTypes { None = 1, Days = 2, Date = 3, EOM = 4 };
@@ -546,7 +604,8 @@ namespace TormeVex
         ClientShipping = 2,
         User = 3,
         ContactBilling = 4,
-        ContactShipping = 5
+        ContactShipping = 5,
+        ShippingAddress,
     }
 
     [System.Flags]
@@ -575,7 +634,8 @@ namespace TormeVex
     {
         High,
         Low,
-        Normal
+        Normal,
+        NORMAL,
     }
 
     /// <summary>
@@ -598,7 +658,7 @@ namespace TormeVex
     /// <summary>
     /// Enabled is 0 through implicit numbering.
     /// </summary>
-    public enum EncryptionStatuses { Enabled, Disabled };
+    public enum EncryptionStatuses { Enabled, Disabled, EncryptionEnabled, Auto, EncryptionDisabled };
 
     public enum ErrorTypes
     {
@@ -609,7 +669,9 @@ namespace TormeVex
     {
         NoChange = 0,
         TrueToFalse = 1,
-        FalseToTrue = 2
+        FalseToTrue = 2,
+        IsFlaggedForExcludeFromVendorExport,
+        IsRemovedFromExcludeFromVendorExport,
     }
 
     public enum ExternalAppLaunchParameter
@@ -666,12 +728,15 @@ namespace TormeVex
         SaveAsFavorite,
         OverwriteFavorite,
         CopyFavorite,
-        DeleteFavorite
+        DeleteFavorite,
+        Delete,
+        Add,
+        Update,
     }
 
     public enum FaxDataParentIDTypes { Quotes = 0, MPInvoice = 1, MPPO = 2 };
 
-    public enum FaxDataSources { Braberen = 0, Calnovio = 1 };
+    public enum FaxDataSources { Braberen = 0, Calnovio = 1, AutoGenerated };
 
     public enum FaxDataTypes
     {
@@ -681,6 +746,7 @@ namespace TormeVex
         PDF = 0, //Latest Version
         TIFF = 1, //Old Version
         Text = 2, //Latest Version, ASCII Print
+        Unknown,
     };
 
     public enum FaxEmailMethods { Fax = 0, Email = 1, Print = 2, EDI = 3 };
@@ -691,7 +757,9 @@ namespace TormeVex
         Shipping,
         User,
         Configuration,
-        ShippingContact
+        ShippingContact,
+        ShippingAddressContact,
+        ShippingAddress,
     }
 
     public enum FaxStatuses

@@ -3,6 +3,7 @@ namespace TormeVex
     /// <summary>The web page a configurator runs in; Unknown for the desktop program.</summary>
     public enum WebConfiguratorContext
     {
-        Unknown
+        Unknown,
+        NotSet
     }
 }

@@ -4,6 +4,8 @@ namespace TormeVex.Quotation
     public enum MarkupTypes
     {
         Markup = 0,
-        Margin
+        Margin,
+        StandardCost,
+        None
     }
 }

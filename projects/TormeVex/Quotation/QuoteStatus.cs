@@ -8,6 +8,24 @@ namespace TormeVex.Quotation
         NotSpecified,
         Revision,
         Cancelled,
-        Parked
+        Parked,
+        Processing,
+        Open,
+        Working,
+        Accepted,
+        Opportunity,
+        Engineer,
+        eCreated,
+        eDeleted,
+        Deleted,
+        NotSet,
+        Closed,
+        PendingVerification,
+        OrderVerificationComplete,
+        CanceledAfterBeingPlacedInAPO,
+        ReadyForRelease,
+        DELETED,
+        TEMPLATE,
+        Quote
     }
 }

@@ -1,0 +1,16 @@
+using System;
+using System.Collections.Generic;
+namespace TormeVex
+{
+    public class BaseRemotingMessageLogSearch
+    {
+        public int MaxRecords { get; set; }
+
+        public DateTime StartDate { get; set; }
+        public DateTime StopDate { get; set; }
+        public int TokenID { get; set; }
+        public Guid MachineID { get; set; }
+        public Guid UserID { get; set; }
+
+    }
+}

@@ -1,0 +1,7 @@
+namespace TormeVex.Quotation
+{
+    public enum OrderHoldTypes
+    {
+        POHoldOrder,
+    }
+}

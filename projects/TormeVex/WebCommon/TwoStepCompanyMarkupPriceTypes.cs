@@ -1,0 +1,8 @@
+namespace WeltaRia.WebCommon
+{
+    public enum TwoStepCompanyMarkupPriceTypes
+    {
+        TwoStepCostOnly,
+
+    }
+}

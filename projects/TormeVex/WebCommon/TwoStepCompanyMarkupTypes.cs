@@ -1,0 +1,9 @@
+namespace WeltaRia.WebCommon
+{
+    public enum TwoStepCompanyMarkupTypes
+    {
+        TwoStepDefault,
+        NoRestriction,
+
+    }
+}
