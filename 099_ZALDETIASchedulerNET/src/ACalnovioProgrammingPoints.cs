@@ -7,6 +7,7 @@ using TormeVex.Purchasing;
 using ZALDETIA.TrackingShared;
 using ZALDETIA.InventoryManager;
 using TormeVex;
+using Assembly = System.Reflection.Assembly;
 
 namespace ZALDETIA.SchedulerNET
 {

@@ -9,6 +9,11 @@ namespace ZALDETIA.SchedulerNET.Data
         /// </summary>
         PurchaseOrder,
         AssemblySequence,
-        PurchasedPart
+        PurchasedPart,
+        // The purchase order screens name the purchase order table these ways too.
+        PurchaseOrders = PurchaseOrder,
+        PurchaseOrderTable = PurchaseOrder,
+        CalnoVio = PurchaseOrder,
+        AssemblySequences = AssemblySequence
     }
 }

@@ -11,6 +11,9 @@ namespace ZALDETIA.InventoryManager
         InventoryTransfer,
         Container,
         SearchItemRequireLocation,
-        FormInventoryCount
+        FormInventoryCount,
+        ItemMaster = 7,
+        ItemMasterView = 8,
+        SelectFromInventory = 9
 	}
 }

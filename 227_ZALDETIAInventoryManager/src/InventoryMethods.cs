@@ -9,6 +9,9 @@ namespace ZALDETIA.InventoryManager
 		None,  //0
 		MRP,  //1
 		KanBan,  //2
-		All  //3
+		All,  //3
+		KANBAN = KanBan,
+		NONE = None,
+		SpecialOrder = 4
 	}
 }

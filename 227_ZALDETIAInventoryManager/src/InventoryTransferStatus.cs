@@ -9,6 +9,11 @@ namespace ZALDETIA.InventoryManager
         Transfered,
         Received,
         Cancelled,
-        Pending = New
+        Pending = New,
+        Building = 4,
+        Canceled = 5,
+        Closed = 6,
+        Completed = 7,
+        Sent = 8
     }
 }

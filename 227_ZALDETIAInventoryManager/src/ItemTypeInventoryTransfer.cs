@@ -9,6 +9,9 @@ namespace ZALDETIA.InventoryManager
         WorkOrder,  //1
         Assembly,  //2
         Container,  //3
-        Workorder = WorkOrder
+        Workorder = WorkOrder,
+        ItemSequence = 4,
+        TransferContainer = 5,
+        ctCONTAINER = 6
     }
 }

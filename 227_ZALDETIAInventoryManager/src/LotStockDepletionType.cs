@@ -13,6 +13,8 @@ namespace ZALDETIA.InventoryManager
         /// <summary>
         /// Last In First Out Stock Depletion Method
         /// </summary>
-        LIFO
+        LIFO,
+        FirstIn = 3,
+        LastIn = 4
     }
 }

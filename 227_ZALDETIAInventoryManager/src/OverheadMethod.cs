@@ -24,6 +24,8 @@ namespace ZALDETIA.InventoryManager
         /// Overhead costs will not be calculated, only the manual costs will be included in 
         /// the total costs
         /// </summary>
-        Manual
+        Manual,
+        Labor = 4,
+        Material = 5
     }
 }

@@ -6,6 +6,8 @@ namespace ZALDETIA.InventoryManager
     public enum QuantityAdjustType
     {
         OnHandQuantity,
-        ScrapQuantity
+        ScrapQuantity,
+        OnHand = 2,
+        Scrap = 3
     }
 }

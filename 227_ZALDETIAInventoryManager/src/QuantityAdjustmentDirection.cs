@@ -6,6 +6,8 @@ namespace ZALDETIA.InventoryManager
     public enum QuantityAdjustmentDirection
     {
         Increase,
-        Decrease
+        Decrease,
+        Add = 2,
+        Subtract = 3
     }
 }

@@ -29,7 +29,9 @@ namespace ZALDETIA.View
     Location,
     ActualDateCompleted,
     RushOrder,
-    SubLocation
+    SubLocation,
+    CompletionBy = 9,
+    LoadBy = 10
   }
 
   public enum BrabeRenTableAlteredV2Schema
@@ -48,7 +50,9 @@ namespace ZALDETIA.View
     /// And is 0 and is therefore the default value.
     /// </summary>
     And,
-    Or
+    Or,
+    Mandatory = 2,
+    Optional = 3
   }
 
   #endregion //End Delegates and Enumerations

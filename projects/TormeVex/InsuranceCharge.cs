@@ -18,5 +18,7 @@ namespace TormeVex
 
         public int ChargeID { get; set; }
 
+        public bool AppliedToInvoice { get; set; }
+        public double TotalCustomerPrice { get; set; }
     }
 }

@@ -3,5 +3,7 @@ namespace TormeVex
     public enum QuoteType
     {
         TwoStep,
+        ReturnDisplay = 1,
+        Service = 2
     }
 }

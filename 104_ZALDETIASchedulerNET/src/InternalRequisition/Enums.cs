@@ -21,7 +21,9 @@ namespace ZALDETIA.SchedulerNET
         Loaded = 2,
         Shipped = 3,
         InTransit = 4,
-        PartiallyDelivered = 5
+        PartiallyDelivered = 5,
+        Completed = 6,
+        Open = 7
     }
 
     // Shipping

@@ -12,6 +12,8 @@ namespace TormeVex.Purchasing
         SpecialOrder,
         SpecialPartsOrder,
         Stock,
-        Vendor
+        Vendor,
+        ItemMaster = 11,
+        Unit = 12
     }
 }

@@ -30,6 +30,10 @@ namespace TormeVex.Scheduling
         Complete,
         None,
         UnScheduled,
-        Released
+        Released,
+        Finished = 26,
+        InProcess = 27,
+        NotStarted = 28,
+        OnHold = 29
     }
 }

@@ -9,6 +9,8 @@ namespace ZALDETIA.SchedulerNET
         None = 0,
         SoftStop = 1,
         HardStop = 2,
+        BlockOperation = 3,
+        NoAlert = 4
     }
 
 	public enum ScanAssemblyToShipmentLoadChildDefaultValues : int
@@ -18,6 +20,8 @@ namespace ZALDETIA.SchedulerNET
 		/// </summary>
 		Checked = 0,
 		Unchecked = 1,
+		DoNotLoadChildren = 2,
+		LoadChildren = 3
 	}
 
 	public enum ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues : int
@@ -25,6 +29,9 @@ namespace ZALDETIA.SchedulerNET
 		Visible = 0,
 		Locked = 1,
 		Hidden = 2,
+		AlwaysHidden = 3,
+		AlwaysUncheckable = 4,
+		SelectedCheckable = 5
 	}
 		
 }
