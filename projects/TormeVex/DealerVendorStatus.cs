@@ -2,5 +2,7 @@ namespace TormeVex
 {
     public enum DealerVendorStatus
     {
+        Active = 1,
+        Inactive = 2
     }
 }

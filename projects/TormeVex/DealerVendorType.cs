@@ -2,5 +2,7 @@ namespace TormeVex
 {
     public enum DealerVendorType
     {
+        Supplier = 1,
+        Dealer = 2
     }
 }

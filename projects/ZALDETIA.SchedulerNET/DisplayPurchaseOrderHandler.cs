@@ -1,4 +1,5 @@
 namespace ZALDETIA.SchedulerNET
 {
-    public delegate void DisplayPurchaseOrderHandler(object sender, System.EventArgs e);
+    /// <summary>Asks the program to show a purchase order; it answers with the form it shows, or null.</summary>
+    public delegate FormEditPurchaseOrder DisplayPurchaseOrderHandler(TormeVex.Purchasing.DisplayPurchaseOrderEventInfo PurchaseOrderInfo);
 }

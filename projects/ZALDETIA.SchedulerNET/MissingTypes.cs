@@ -1,3 +1,5 @@
+using System.Collections.Generic;
+using System.Linq;
 using System.Windows.Forms;
 
 namespace TrackPointMaintenance
@@ -87,151 +89,14 @@ namespace ZALDETIA.SchedulerNET.Invoicing
 
 namespace ZALDETIA.InventoryManager
 {
-    /// <summary>Shows an item's usage chart.</summary>
-    public class ChartForm : Form
-    {
-    }
 
-    /// <summary>Picks an inventory report to print.</summary>
-    public class ChooseReport : Form
-    {
-    }
-
-    /// <summary>Asks to confirm an inventory change.</summary>
-    public class FormConfirmationDialog : Form
-    {
-    }
-
-    /// <summary>Edits the container types.</summary>
-    public class FormContainerType : Form
-    {
-    }
-
-    /// <summary>Edits an item's quantity in a container.</summary>
-    public class FormEditItemContainer : Form
-    {
-    }
-
-    /// <summary>Picks a container.</summary>
-    public class FormSelectContainer : Form
-    {
-    }
-
-    /// <summary>Unloads an item from a container to a branch.</summary>
-    public class FormUnloadItemContainer : Form
-    {
-    }
-
-    /// <summary>Shows the containers an item is in.</summary>
-    public class FormViewContainer : Form
-    {
-    }
-
-    /// <summary>Finds journal entries.</summary>
-    public class FormFindJournal : Form
-    {
-    }
-
-    /// <summary>The inventory transactions screen.</summary>
-    public class TransactionMasterControl : UserControl
-    {
-    }
 }
 
 namespace ZALDETIA.ItemMasterControl
 {
-    /// <summary>An item's usage by week.</summary>
-    public class CtrlWeeklyUsage : UserControl
-    {
-    }
-
-    /// <summary>The item masters to reorder, as a dashboard.</summary>
-    public class Dashboard : UserControl
-    {
-    }
-
-    /// <summary>Adds an item master to containers or removes it.</summary>
-    public class FormAddDeleteContainer : Form
-    {
-    }
-
-    /// <summary>Adds a free-on-board term.</summary>
-    public class FormAddFreeOnBoard : Form
-    {
-    }
-
-    /// <summary>Adds a purchase order shipping method.</summary>
-    public class FormAddPOShippingMethod : Form
-    {
-    }
-
-    /// <summary>Shows a container's journal.</summary>
-    public class FormContainerJournal : Form
-    {
-    }
-
-    /// <summary>Copies an item master under a new code.</summary>
-    public class FormCopyItemMaster : Form
-    {
-    }
-
-    /// <summary>Shows an item master's cost history.</summary>
-    public class FormCostHistory : Form
-    {
-    }
-
-    /// <summary>Edits an item master's labor costing.</summary>
-    public class FormLaborCosting : Form
-    {
-    }
-
-    /// <summary>Shows an item master's linked parts.</summary>
-    public class FormLinkedParts : Form
-    {
-    }
-
-    /// <summary>Edits the standard costs of item masters.</summary>
-    public class FormStandardCosting : Form
-    {
-    }
 
     /// <summary>Searches the parts database for a part.</summary>
     public class PartSearchForm : Form
-    {
-    }
-
-    /// <summary>Shows the vendors of a part.</summary>
-    public class PartToVendorsList : Form
-    {
-    }
-
-    /// <summary>Picks a branch.</summary>
-    public class SelectBranch : Form
-    {
-    }
-
-    /// <summary>Adds or edits a vendor's part.</summary>
-    public class AddEditVendorPart : Form
-    {
-    }
-
-    /// <summary>The inventory transfer requests.</summary>
-    public class CtrlInventoryTransferRequest : UserControl
-    {
-    }
-
-    /// <summary>Adds an inventory group.</summary>
-    public class FormAddInventoryGroup : Form
-    {
-    }
-
-    /// <summary>Updates the inventory classification for a date range.</summary>
-    public class FormUpdateInventoryClassification : Form
-    {
-    }
-
-    /// <summary>A kind of item master.</summary>
-    public class InventoryItemType
     {
     }
 
@@ -256,24 +121,116 @@ namespace TormeVex
 
 namespace ZALDETIA.Controls.PropControl
 {
-    /// <summary>An item of a check box combo box: the check box and the item it stands for.</summary>
+    /// <summary>An item of a check box combo box: its check state and the list item it stands for.</summary>
     public class CheckBoxComboBoxItem
     {
+        public CheckBoxComboBoxItem(object Item)
+        {
+            ComboBoxItem = Item;
+        }
+
+        public object ComboBoxItem { get; private set; }
+
+        /// <summary>Checking an item selects the list item it wraps, where that can be selected.</summary>
+        public bool Checked
+        {
+            get
+            {
+                ISelectableItem item = ComboBoxItem as ISelectableItem;
+                return item != null && item.Selected;
+            }
+            set
+            {
+                ISelectableItem item = ComboBoxItem as ISelectableItem;
+                if (item != null)
+                    item.Selected = value;
+            }
+        }
     }
 
-    /// <summary>The items of a check box combo box, each wrapping a list item with its display and value.</summary>
-    public class ListSelectionWrapper<T>
+    public interface ISelectableItem
     {
+        bool Selected { get; set; }
     }
 
-    /// <summary>A list item of a check box combo box with its display and value.</summary>
-    public class ObjectSelectionWrapper<T>
+    /// <summary>
+    /// The items of a check box combo box: each of a list's items (data rows, or objects) with the
+    /// column or property shown for it and the one that is its value.
+    /// </summary>
+    public class ListSelectionWrapper<T> : List<ObjectSelectionWrapper<T>>
     {
+        public ListSelectionWrapper(System.Collections.IEnumerable Items, string DisplayName, string ValueName)
+        {
+            foreach (T item in Items)
+                Add(new ObjectSelectionWrapper<T>(item, this, DisplayName, ValueName));
+        }
+
+        /// <summary>The values of the checked items, separated by commas; empty when none is checked.</summary>
+        public string SelectedValues
+        {
+            get { return string.Join(",", this.Where(i => i.Selected).Select(i => i.Value)); }
+        }
+
+        /// <summary>The names of the checked items, separated by commas.</summary>
+        public string SelectedNames
+        {
+            get { return string.Join(", ", this.Where(i => i.Selected).Select(i => i.Name)); }
+        }
+    }
+
+    /// <summary>A list item of a check box combo box with its name, value and check state.</summary>
+    public class ObjectSelectionWrapper<T> : ISelectableItem
+    {
+        private readonly ListSelectionWrapper<T> m_Owner;
+        private readonly string m_DisplayName;
+        private readonly string m_ValueName;
+
+        public ObjectSelectionWrapper(T Item, ListSelectionWrapper<T> Owner, string DisplayName, string ValueName)
+        {
+            this.Item = Item;
+            m_Owner = Owner;
+            m_DisplayName = DisplayName;
+            m_ValueName = ValueName;
+        }
+
+        public T Item { get; private set; }
+        public bool Selected { get; set; }
+
+        public string Name
+        {
+            get { return Read(m_DisplayName); }
+        }
+
+        public string Value
+        {
+            get { return Read(m_ValueName); }
+        }
+
+        /// <summary>What the closed combo box shows: the names of all checked items.</summary>
+        public string NameConcatenated
+        {
+            get { return m_Owner.SelectedNames; }
+        }
+
+        private string Read(string Member)
+        {
+            System.Data.DataRow row = Item as System.Data.DataRow;
+            if (row != null)
+                return System.Convert.ToString(row[Member]);
+            System.Reflection.PropertyInfo property = Item == null ? null : Item.GetType().GetProperty(Member);
+            return property == null ? System.Convert.ToString(Item) : System.Convert.ToString(property.GetValue(Item, null));
+        }
+
+        public override string ToString()
+        {
+            return Name;
+        }
     }
 
     /// <summary>How a check box combo box draws its check boxes.</summary>
     public class CheckBoxProperties
     {
+        public System.Drawing.Color ForeColor { get; set; } = System.Drawing.SystemColors.ControlText;
     }
 }
 
@@ -319,11 +276,6 @@ namespace ZALDETIA.SchedulerNET
     {
     }
 
-    /// <summary>Picks a vendor shipment.</summary>
-    public class FormChooseVendorShipment : Form
-    {
-    }
-
     /// <summary>Shows the purchased parts that failed validation.</summary>
     public class FormDisplayPurchasedPartValidationMessages : Form
     {
@@ -334,23 +286,8 @@ namespace ZALDETIA.SchedulerNET
     {
     }
 
-    /// <summary>Shows the result of a vendor integration.</summary>
-    public class FormIntegrationDialog : Form
-    {
-    }
-
     /// <summary>Gives items (views, reports) to users.</summary>
     public class FormItemsToUser : Form
-    {
-    }
-
-    /// <summary>Edits the filters of a landed cost.</summary>
-    public class FormLandedCostFilters : Form
-    {
-    }
-
-    /// <summary>Picks landed cost templates.</summary>
-    public class FormLandedCostTemplateChooser : Form
     {
     }
 
@@ -364,11 +301,6 @@ namespace ZALDETIA.SchedulerNET
     {
     }
 
-    /// <summary>Searches special order parts.</summary>
-    public class FormSearchSpecialPartOrder : Form
-    {
-    }
-
     /// <summary>Edits a view's search filter and sort.</summary>
     public class FormSetupViewFilter : Form
     {
@@ -376,16 +308,6 @@ namespace ZALDETIA.SchedulerNET
 
     /// <summary>Splits a work order.</summary>
     public class FormSplitWorkOrders : Form
-    {
-    }
-
-    /// <summary>Picks vendor discount templates.</summary>
-    public class FormVendorDiscountTemplateChooser : Form
-    {
-    }
-
-    /// <summary>Edits the filters of a vendor discount template.</summary>
-    public class FormVendorDiscountTemplateFilters : Form
     {
     }
 
@@ -414,21 +336,10 @@ namespace ZALDETIA.SchedulerNET
     {
     }
 
-    /// <summary>A purchase order approval tier of a user.</summary>
-    public class POApprovalTier
-    {
-    }
-
-    /// <summary>What a purchase order search looks for.</summary>
-    public class POSearchData
-    {
-    }
-
     /// <summary>The purchase lots of a purchase order.</summary>
     public class PurchaseLotCollection
     {
     }
-
 
     /// <summary>A field of the purchased parts view.</summary>
     public class PurchasedPartViewField
@@ -440,19 +351,10 @@ namespace ZALDETIA.SchedulerNET
     {
     }
 
-    /// <summary>A unit of measure of a part.</summary>
-    public class UnitOfMeasureInfo
-    {
-    }
-
     /// <summary>A view field read from XML data.</summary>
     public class XmlViewField
     {
     }
-
-
-
-
 
     /// <summary>A name with its integer ID (a shift, a branch).</summary>
     public class NameInt : TormeVex.NameValue.NameID
@@ -474,13 +376,5 @@ namespace ZALDETIA.View
 
 namespace ZALDETIA.TransactionControl
 {
-    /// <summary>Edits which journal entries the transaction screen shows.</summary>
-    public class FormFilterJournal : Form
-    {
-    }
 
-    /// <summary>Which locations the journal shows.</summary>
-    public enum JournalLocationFilter
-    {
-    }
 }
