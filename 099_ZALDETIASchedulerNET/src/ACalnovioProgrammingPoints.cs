@@ -7,7 +7,6 @@ using TormeVex.Purchasing;
 using ZALDETIA.TrackingShared;
 using ZALDETIA.InventoryManager;
 using TormeVex;
-using Assembly = System.Reflection.Assembly;
 
 namespace ZALDETIA.SchedulerNET
 {

@@ -81,8 +81,6 @@ namespace ZALDETIA.SchedulerNET
     {
         None = 0,
         Service = 1,
-        BasedOn = 2,
-        Costing = 3
     }
 
     /// <summary>
@@ -116,7 +114,6 @@ namespace ZALDETIA.SchedulerNET
         LoadAll = 0,
         RemoveFromShipment = 1,
         MoveToShipment = 2,
-        DONOTHING = 3
     }
 
     /// <summary>
@@ -144,9 +141,6 @@ namespace ZALDETIA.SchedulerNET
         InternalRequisition = 6,
         PickList = 7,
         CreditMemo = 8,
-        Credit = 9,
-        Creditmemo = CreditMemo,
-        SHIPPING = 10
     }
 
     public enum DataDefinitionRecordPattern
@@ -154,9 +148,6 @@ namespace ZALDETIA.SchedulerNET
         WorkOrder = 0,
         Assembly = 1,
         Part = 2,
-        Assemblies = 3,
-        None = 4,
-        Parts = 5
     }
 
     public enum ExceptionTypes
@@ -184,9 +175,6 @@ namespace ZALDETIA.SchedulerNET
         ShippingMethod = 8,
         InvoicedDate = 9,
         SystemDate = 10,
-        ActualShipDates = 11,
-        CustomerRequestDate = 12,
-        ShippingMethods = 13
     }
 
     public enum FilterWorkOrder
@@ -246,14 +234,7 @@ namespace ZALDETIA.SchedulerNET
         // This enum is used to define locationtype of Location record.
         Both = 0,
         Manufacturing = 1,
-        Inventory = 2,
-        Assembly = 3,
-        Internal = 4,
-        Location = 5,
-        Maintenance = 6,
-        OpenForBusiness = 7,
-        UseForProduction = 8,
-        _Destination = 9
+        Inventory = 2
     }
 
     /// <summary>
@@ -317,8 +298,6 @@ namespace ZALDETIA.SchedulerNET
         NotPrinted = 2,
         PrintedCreditInvoice = 3,
         NotPrintedCreditInvoice = 4,
-        CreditMemo = 5,
-        ToBePrinted = 6
     }
 
     public enum ProductionRunStatus
@@ -353,13 +332,7 @@ namespace ZALDETIA.SchedulerNET
         AllInvoicesOnly = 1,
         PrintedInvoicesOnly = 2,
         NotPrintedInvoicesOnly = 3,
-        All = 4,
-        RetrieveAll = 5,
-        RetrieveOnlyNonPrinted = 6,
-        RetrieveOnlyPrinted = 7,
-        RetrieveOnlyWithInvoice = 8,
-        RetrieveOnlyWithoutInvoice = 9,
-        Tracked = 10
+        All = 4
     }
 
     public enum SalesOrderBillableType
@@ -395,19 +368,6 @@ namespace ZALDETIA.SchedulerNET
         ScanReworkOrder = 18,
         ScanItemMaster = 19,
         InventoryForecasting = 20,
-        BarCodingInvAdjustment = 21,
-        BuildProject = 22,
-        FORECASTING = 23,
-        Forecasting = 24,
-        FormPurchaseOrder = 25,
-        InventoryRequest = 26,
-        Journal = 27,
-        LoadShipment = 28,
-        PurchaseOrders = 29,
-        RETURNED_UNIT_SCAN_MASK = 30,
-        ScanRework = 31,
-        adSPEPrintForm = 32,
-        adSPEUpdateStatus = 33
     }
 
     public enum ScheduleControlSource
@@ -487,22 +447,6 @@ namespace ZALDETIA.SchedulerNET
         InventoryCountReport = 38,
         InventoryTransferRequestReport = 39,
         ShipmentCompletionReport = 40,
-        AssemblyPaperwork = 41,
-        AutoGenerateInterCompanyPurchaseOrders = 42,
-        ContainerAndMaterialExternal = 43,
-        ContainerAndMaterialInternal = 44,
-        CustomerInvoice = 45,
-        InventoryTransactionsReport = 46,
-        ItemMaster = 47,
-        LabelByContainerSequence = 48,
-        MultipleInventoryAdjustments = 49,
-        PackingSlipReport = 50,
-        PurchasePart = 51,
-        PurchasingForm = 52,
-        ViewOrders = 53,
-        WorkOrderManagementCutListReport = 54,
-        WorkorderManagementPrintLabel = 55,
-        itmciReport = 56
     }
 
     /// <summary>
@@ -527,10 +471,6 @@ namespace ZALDETIA.SchedulerNET
         ClientsWithIssueableCreditMemo = 0,
         ClientsWithNonIssueableCreditMemo = 1,
         All = 2,
-        Issueable = 3,
-        NonIssueable = 4,
-        _noSearch = 5,
-        _searchBar = 6
     }
 
     public enum SearchSalesOrderFilterType
@@ -539,10 +479,6 @@ namespace ZALDETIA.SchedulerNET
         Open = 1,
         Billable = 2,
         Finished = 3,
-        DueDate = 4,
-        FilterSalesOrderWithInvoice = 5,
-        InvoiceFromWorkOrder = 6,
-        SearchMultipleInvoices = 7
     }
 
     public enum SentInfoStatus
@@ -552,8 +488,6 @@ namespace ZALDETIA.SchedulerNET
         NotSent = 2,
         SentCreditInvoice = 3,
         NotSentCreditInvoice = 4,
-        CreditMemo = 5,
-        ToBeSent = 6
     }
 
     public enum ScheduleViews
@@ -561,7 +495,6 @@ namespace ZALDETIA.SchedulerNET
         ParentMasterSchedule = 0,
         MasterSchedule = 1,
         WorkCenter = 2,
-        Manage = 3
     }
 
     public enum SetupItemMasterControlType
@@ -570,14 +503,12 @@ namespace ZALDETIA.SchedulerNET
         WeeklyUsage = 1,
         Forecasting = 2,
         Dashboard = 3,
-        ReorderDashboard = 4
     }
 
     public enum ShipDateCheckTypes
     {
         WorkOrderPlanShipDate = 0,
         ShipmentShipDate = 1,
-        ShippedDate = 2
     }
     #endregion
 }

@@ -9,11 +9,6 @@ namespace ZALDETIA.SchedulerNET.Data
         /// </summary>
         PurchaseOrder,
         AssemblySequence,
-        PurchasedPart,
-        // The purchase order screens name the purchase order table these ways too.
-        PurchaseOrders = PurchaseOrder,
-        PurchaseOrderTable = PurchaseOrder,
-        CalnoVio = PurchaseOrder,
-        AssemblySequences = AssemblySequence
+        PurchasedPart
     }
 }

@@ -11,9 +11,6 @@ namespace ZALDETIA.InventoryManager
         InventoryTransfer,
         Container,
         SearchItemRequireLocation,
-        FormInventoryCount,
-        ItemMaster = 7,
-        ItemMasterView = 8,
-        SelectFromInventory = 9
+        FormInventoryCount
 	}
 }

@@ -9,12 +9,6 @@ namespace ZALDETIA.InventoryManager
         FIFO,
         LIFO,
         Average,
-        BOM,
-        ItemMasterBom = 5,
-        MultilevelBOM = 6,
-        PurchaseLotAverageCost = 7,
-        PurchaseLotFIFO = 8,
-        PurchaseLotLIFO = 9,
-        Standard = 10
+        BOM
     }
 }

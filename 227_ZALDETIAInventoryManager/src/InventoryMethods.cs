@@ -9,9 +9,6 @@ namespace ZALDETIA.InventoryManager
 		None,  //0
 		MRP,  //1
 		KanBan,  //2
-		All,  //3
-		KANBAN = KanBan,
-		NONE = None,
-		SpecialOrder = 4
+		All  //3
 	}
 }

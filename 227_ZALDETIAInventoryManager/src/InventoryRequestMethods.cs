@@ -10,7 +10,6 @@ namespace ZALDETIA.InventoryManager
         /// </summary>
         None,  //0
         Transfer,  //1
-        InternalRequisition,  //2
-        AsRequired = 3
+        InternalRequisition  //2
     }
 }

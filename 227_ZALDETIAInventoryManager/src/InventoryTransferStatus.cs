@@ -9,11 +9,6 @@ namespace ZALDETIA.InventoryManager
         Transfered,
         Received,
         Cancelled,
-        Pending = New,
-        Building = 4,
-        Canceled = 5,
-        Closed = 6,
-        Completed = 7,
-        Sent = 8
+        Pending = New
     }
 }

@@ -9,9 +9,6 @@ namespace ZALDETIA.InventoryManager
         WorkOrder,  //1
         Assembly,  //2
         Container,  //3
-        Workorder = WorkOrder,
-        ItemSequence = 4,
-        TransferContainer = 5,
-        ctCONTAINER = 6
+        Workorder = WorkOrder
     }
 }

@@ -13,8 +13,6 @@ namespace ZALDETIA.InventoryManager
         /// <summary>
         /// Last In First Out Stock Depletion Method
         /// </summary>
-        LIFO,
-        FirstIn = 3,
-        LastIn = 4
+        LIFO
     }
 }

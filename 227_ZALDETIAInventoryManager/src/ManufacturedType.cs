@@ -7,10 +7,6 @@ namespace ZALDETIA.InventoryManager
         /// </summary>
         None = -1, 
         MTS = 0, 
-        MTO = 1,
-        Internal = 2,
-        Manufactured = 3,
-        Neither = 4,
-        Unknown = 5
+        MTO = 1
     }
 }

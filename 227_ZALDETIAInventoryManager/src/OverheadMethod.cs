@@ -24,8 +24,6 @@ namespace ZALDETIA.InventoryManager
         /// Overhead costs will not be calculated, only the manual costs will be included in 
         /// the total costs
         /// </summary>
-        Manual,
-        Labor = 4,
-        Material = 5
+        Manual
     }
 }

@@ -6,8 +6,6 @@ namespace ZALDETIA.InventoryManager
     public enum QuantityAdjustType
     {
         OnHandQuantity,
-        ScrapQuantity,
-        OnHand = 2,
-        Scrap = 3
+        ScrapQuantity
     }
 }

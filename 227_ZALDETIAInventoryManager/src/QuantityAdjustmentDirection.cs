@@ -6,8 +6,6 @@ namespace ZALDETIA.InventoryManager
     public enum QuantityAdjustmentDirection
     {
         Increase,
-        Decrease,
-        Add = 2,
-        Subtract = 3
+        Decrease
     }
 }

@@ -9,7 +9,6 @@ namespace ZALDETIA.InventoryManager
         /// The numeric value follows declaration order, so append new members at the end.
         /// </summary>
         InventoryItem,
-        PurchaseOrder,
-        Default = 2
+        PurchaseOrder
     }
 }

@@ -580,8 +580,8 @@ namespace ZALDETIA.VendorControl
                     m_oDealerVendor.Name = m_oVendor.Name;
                     // The ID is 0 for "<New>" and the existing dealer vendor's ID otherwise.
                     m_oDealerVendor.ID = Convert.ToInt32(cbxDealerVendors.SelectedValue);
-                    m_oDealerVendor.Type = (TormeVex.DealerVendorType)cbxType.SelectedItem;
-                    m_oDealerVendor.Status = (TormeVex.DealerVendorStatus)cbxStatus.SelectedItem;
+                    m_oDealerVendor.Type = (TormeVex.DealerVendor.DealerVendorType)cbxType.SelectedItem;
+                    m_oDealerVendor.Status = (TormeVex.DealerVendor.DealerVendorStatus)cbxStatus.SelectedItem;
                     m_oDealerVendor.Icon = pctIcon.Image;
                 }
             }
@@ -845,9 +845,9 @@ namespace ZALDETIA.VendorControl
         {
             cbxType.Items.Clear();
             cbxStatus.Items.Clear();
-            foreach (TormeVex.DealerVendorType type in Enum.GetValues(typeof(TormeVex.DealerVendorType)))
+            foreach (TormeVex.DealerVendor.DealerVendorType type in Enum.GetValues(typeof(TormeVex.DealerVendor.DealerVendorType)))
                 cbxType.Items.Add(type);
-            foreach (TormeVex.DealerVendorStatus status in Enum.GetValues(typeof(TormeVex.DealerVendorStatus)))
+            foreach (TormeVex.DealerVendor.DealerVendorStatus status in Enum.GetValues(typeof(TormeVex.DealerVendor.DealerVendorStatus)))
                 cbxStatus.Items.Add(status);
 
             m_alDealerVendors = new TormeVex.DealerVendor.DealerVendorDefinitionList();
@@ -868,8 +868,8 @@ namespace ZALDETIA.VendorControl
                 TormeVex.DealerVendor.DealerVendorDefinition def = new TormeVex.DealerVendor.DealerVendorDefinition();
                 if (row["ID"] != System.DBNull.Value) def.ID = Convert.ToInt32(row["ID"]);
                 if (row["Name"] != System.DBNull.Value) def.Name = row["Name"].ToString();
-                if (row["Status"] != System.DBNull.Value) def.Status = (TormeVex.DealerVendorStatus)Convert.ToByte(row["Status"]);
-                if (row["VendorType"] != System.DBNull.Value) def.Type = (TormeVex.DealerVendorType)Convert.ToByte(row["VendorType"]);
+                if (row["Status"] != System.DBNull.Value) def.Status = (TormeVex.DealerVendor.DealerVendorStatus)Convert.ToByte(row["Status"]);
+                if (row["VendorType"] != System.DBNull.Value) def.Type = (TormeVex.DealerVendor.DealerVendorType)Convert.ToByte(row["VendorType"]);
                 if (row["IconComp"] != System.DBNull.Value) def.IconComp = (byte[])row["IconComp"];
                 m_alDealerVendors.Add(def);
             }
@@ -884,8 +884,8 @@ namespace ZALDETIA.VendorControl
             System.Data.DataRow newRow = dt.NewRow();
             newRow["ID"] = 0;
             newRow["Name"] = "<New>";
-            newRow["Status"] = TormeVex.DealerVendorStatus.Active;
-            newRow["VendorType"] = TormeVex.DealerVendorType.Supplier;
+            newRow["Status"] = TormeVex.DealerVendor.DealerVendorStatus.Active;
+            newRow["VendorType"] = TormeVex.DealerVendor.DealerVendorType.Supplier;
             dt.Rows.InsertAt(newRow, 1);
 
 
@@ -1243,8 +1243,8 @@ namespace ZALDETIA.VendorControl
                     DisableDealerVendorControls(false);
 
                     //Set Defaults for new
-                    cbxType.SelectedItem = TormeVex.DealerVendorType.Supplier;
-                    cbxStatus.SelectedItem = TormeVex.DealerVendorStatus.Active;
+                    cbxType.SelectedItem = TormeVex.DealerVendor.DealerVendorType.Supplier;
+                    cbxStatus.SelectedItem = TormeVex.DealerVendor.DealerVendorStatus.Active;
                     btnSelectIcon.Enabled = true;
                 }
             }

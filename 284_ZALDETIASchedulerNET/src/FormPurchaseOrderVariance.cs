@@ -12,7 +12,7 @@ namespace ZALDETIA.SchedulerNET
 	/// stands for m_alParts[i], so rows must be added in list order and never added or removed by
 	/// the user.
 	/// </summary>
-	public partial class FormPurchaseOrderVariance : Form
+	public class FormPurchaseOrderVariance : Form
 	{
 		private const string HELP_FILE_NAME = "CalnoVio.chm";
 		private const string HELP_FILE_TOPIC = "CalnoVio/Purchasing_Module/Purchase_Order_Variance_Reason_Form.htm";
@@ -138,7 +138,6 @@ namespace ZALDETIA.SchedulerNET
 		}
 		private void btnAccept_Click(object sender, EventArgs e)
 		{
-			if (this.m_alGroups != null) { this.AcceptGroups(); return; }
 			// Relies on the grid rows matching m_alParts one to one, in the same order.
 			for (int i = 0; i < this.dgvReasons.Rows.Count; i++)
 			{

@@ -10,7 +10,7 @@ namespace ZALDETIA.SchedulerNET
     /// A list of purchase lots kept in step with the PurchaseLots table. The SyncRowToPurchaseLot
     /// and SyncPurchaseLotToRow methods name every column they read and write.
     /// </summary>
-    public partial class PurchaseLotList : List<PurchaseLot>
+    public class PurchaseLotList : List<PurchaseLot>
     {
         #region vars and constants
 
@@ -238,7 +238,7 @@ namespace ZALDETIA.SchedulerNET
     /// One goods-receipt lot. Its values are copied to and from LotDataRow only by PurchaseLotList,
     /// not when a property is set.
     /// </summary>
-    public partial class PurchaseLot
+    public class PurchaseLot
     {
         #region variables and properties
 

@@ -908,7 +908,7 @@ namespace ZALDETIA.SchedulerNET
 			this.lvwBranches.Size = new Size(907, 131);
 			this.lvwBranches.TabIndex = 0;
 			this.lvwBranches.UseCompatibleStateImageBehavior = false;
-			this.lvwBranches.View = System.Windows.Forms.View.Details;
+			this.lvwBranches.View = View.Details;
 			this.lvwBranches.SelectedIndexChanged += new EventHandler(this.lvwBranches_SelectedIndexChanged);
 			//
 			// BranchNameColumn

@@ -13,7 +13,7 @@ namespace ZALDETIA.SchedulerNET
 	/// One bought-in part line on a purchase order, loaded from part sequence records, with dirty
 	/// tracking for vendor part number and cost and a deletion flag read at save time.
 	/// </summary>
-	public partial class PurchasedPart : ICloneable
+	public class PurchasedPart : ICloneable
 	{
 		private string m_sPurchaseOrderID; 
 		private BaseDataAccess m_oDA; 

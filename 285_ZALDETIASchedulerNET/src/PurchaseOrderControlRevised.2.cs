@@ -322,7 +322,7 @@ namespace ZALDETIA.SchedulerNET
                 }
                 else if (this.cboBranches.SelectedItem != null)
                 {
-                    VendorPartLocation = m_oDA.GetVendorPartLocation(PPG.ItemMasterID, ((ZALDETIA.SchedulerNET.POBranch)this.cboBranches.SelectedItem).BranchID, m_oPurchaseOrder.VendorID);
+                    VendorPartLocation = m_oDA.GetVendorPartLocation(PPG.ItemMasterID, ((TormeVex.Purchasing.POBranch)this.cboBranches.SelectedItem).BranchID, m_oPurchaseOrder.VendorID);
                 }
 
                 if (this.cboBranches.SelectedItem != null && this.cboVendors.SelectedItem != null)
@@ -438,7 +438,7 @@ namespace ZALDETIA.SchedulerNET
 
             oPPG.VendorPartNumber = VendorPartNumber;
 
-            foreach (ZALDETIA.SchedulerNET.PurchasedPart oPP in oPPG.PurchasedParts)
+            foreach (TormeVex.Purchasing.PurchasedPart oPP in oPPG.PurchasedParts)
             {
                 oPP.ExpectedReceiveDate = PartExpectedDate;
                 oPP.HasOverwrittenExpectedDate = IsOverwriteExpectedDate;
@@ -494,7 +494,7 @@ namespace ZALDETIA.SchedulerNET
                     //check for item master to have variance in variance list
                     for (int i = 0; i < m_alVariance.Count; i++)
                     {
-                        foreach (ZALDETIA.SchedulerNET.PurchasedPart itemPP in oPPG.PurchasedParts)
+                        foreach (TormeVex.Purchasing.PurchasedPart itemPP in oPPG.PurchasedParts)
                         {
                             //Same variance based off of PurchasedPartID
                             if (itemPP.PurchasedPartID == m_alVariance[i].PurchasedPartID && m_alVariance[i].Variance == null && (itemPP.QuantityReceived - itemPP.Quantity) != 0)
@@ -527,7 +527,7 @@ namespace ZALDETIA.SchedulerNET
                     if (!sameVariance)
                     {
                         ZALDETIA.InventoryManager.POVariance variance = new ZALDETIA.InventoryManager.POVariance();
-                        foreach (ZALDETIA.SchedulerNET.PurchasedPart itemPP in oPPG.PurchasedParts)
+                        foreach (TormeVex.Purchasing.PurchasedPart itemPP in oPPG.PurchasedParts)
                         {
                             // based off the total line numbers and the item masters
                             if (oPPG.Type == TormeVex.Purchasing.PurchaseOrderType.ItemMaster)
@@ -689,7 +689,7 @@ namespace ZALDETIA.SchedulerNET
                                 TormeVex.Purchasing.POVendor SelectedVendor = (TormeVex.Purchasing.POVendor)cboVendors.SelectedItem;
                                 m_iPOFaxEmailMethod = SelectedVendor.POFaxEmailMethod;  //value of 1 or 2 indicates faxing or emailing is on
                                 m_sSelectedVendor = SelectedVendor.Name;
-                                m_sSelectedLocation = ((ZALDETIA.SchedulerNET.POBranch)(cboBranches.SelectedItem)).Name;
+                                m_sSelectedLocation = ((TormeVex.Purchasing.POBranch)(cboBranches.SelectedItem)).Name;
                             }
                             //Lock release code has been removed here as this code needs to occur after the decision to unlock has been made so
                             //potential actions here (e.g. printing) do not release lock resulting in a possible undesired opening of form.

@@ -577,7 +577,7 @@ namespace ZALDETIA.SchedulerNET
                             if (ppgTmp.PurchasedParts.Count > 1)
                             {
                                 double origTotalQty = ppgTmp.Quantity;
-                                foreach (ZALDETIA.SchedulerNET.PurchasedPart purchasedPart in ppgTmp.PurchasedParts)
+                                foreach (TormeVex.Purchasing.PurchasedPart purchasedPart in ppgTmp.PurchasedParts)
                                 {
                                     // If the group quantity was 0, this divides by zero and gives
                                     // NaN or infinity for every part.
@@ -663,7 +663,7 @@ namespace ZALDETIA.SchedulerNET
                             // overwritten, so clearing the cell still counts as a user override.
                             if (!string.IsNullOrEmpty(cellValue))
                                 newExpRecDate = Convert.ToDateTime(cellValue);
-                            foreach (ZALDETIA.SchedulerNET.PurchasedPart pp in ppgTmp.PurchasedParts)
+                            foreach (TormeVex.Purchasing.PurchasedPart pp in ppgTmp.PurchasedParts)
                             {
                                 pp.ExpectedReceiveDate = newExpRecDate;
                                 pp.HasOverwrittenExpectedDate = true;
@@ -897,7 +897,7 @@ namespace ZALDETIA.SchedulerNET
                 PopulatePurchasedPartsGroupsToGrid();
             }
             decimal LandedCostTotal = 0;
-            foreach (ZALDETIA.SchedulerNET.LandedCost landedCost in m_oPurchaseOrder.LandedCosts)
+            foreach (TormeVex.Purchasing.LandedCost landedCost in m_oPurchaseOrder.LandedCosts)
             {
                 LandedCostTotal += landedCost.CalculatedCost;
             }
@@ -933,7 +933,7 @@ namespace ZALDETIA.SchedulerNET
                     }
                 }
 
-                foreach (ZALDETIA.SchedulerNET.PurchaseLot pl in m_oPurchaseOrder.PurchaseLots.FilteredList(ppg.ItemMasterID, ppg.PurchasedPartsGroupID, shipAddressId))
+                foreach (TormeVex.Purchasing.PurchaseLot pl in m_oPurchaseOrder.PurchaseLots.FilteredList(ppg.ItemMasterID, ppg.PurchasedPartsGroupID, shipAddressId))
                 {
                     // Each lot gets the line's landed cost in proportion to what it received, in
                     // stocking units. For example, a cost of 100 with quantity 10, factor 2 and 5

@@ -29,9 +29,7 @@ namespace ZALDETIA.View
     Location,
     ActualDateCompleted,
     RushOrder,
-    SubLocation,
-    CompletionBy = 9,
-    LoadBy = 10
+    SubLocation
   }
 
   public enum BrabeRenTableAlteredV2Schema
@@ -50,9 +48,7 @@ namespace ZALDETIA.View
     /// And is 0 and is therefore the default value.
     /// </summary>
     And,
-    Or,
-    Mandatory = 2,
-    Optional = 3
+    Or
   }
 
   #endregion //End Delegates and Enumerations

@@ -22,10 +22,6 @@ namespace ZALDETIA.View
         ReceivedQuantity = 5,
         PartNumber = 6,
         PartDescription = 7,
-        Dollar = 8,
-        ExpediteDate = 9,
-        ProductionDays = 10,
-        YesNo = 11
     }
 
     /// <summary>
@@ -52,22 +48,6 @@ namespace ZALDETIA.View
         UnrelatedBatchnumber = 16,
         UnrelatedBin = 17,
         UnrelatedCart = 18,
-        BalanceHours = 19,
-        ConstraintDateColumn = 20,
-        EstimatedHours = 21,
-        LastScheduleCompletionDateAndTime = 22,
-        LastScheduleDate = 23,
-        LastScheduleShopDate = 24,
-        LastScheduleStartDate = 25,
-        LastScheduleStartDateAndTime = 26,
-        Priority = 27,
-        QuantityComplete = 28,
-        QuantityInventoried = 29,
-        QuantityOrdered = 30,
-        QuantityPacked = 31,
-        SchedulingAssignedDateColumn = 32,
-        SchedulingPriority = 33,
-        ShopDate = 34
     }
 
     /// <summary>
@@ -234,9 +214,6 @@ namespace ZALDETIA.View
         View = 0,
         Data = 1,
         Both = 2,
-        NONE = 3,
-        Orders = 4,
-        ScheduleView = 5
     }
 
     /// <summary>
@@ -289,23 +266,6 @@ namespace ZALDETIA.View
         InternalShipments = 41,
         Custom = 42,
         LineItemImageElseLineItemMasterImage = 43,
-        AssemblyFinishingUsers = 44,
-        AssemblyReportingGroupsCurrent = 45,
-        AutoTransmitMachine = 46,
-        Client = 47,
-        InternalShipment = 48,
-        LineItem = 49,
-        NN_WO_LI_Vendor = 50,
-        PurchasedPartViewFields = 51,
-        Quote = 52,
-        QuoteHeader = 53,
-        Shipment = 54,
-        TableAccounts = 55,
-        TableItemImages = 56,
-        TableJobs = 57,
-        TableWorkOrders = 58,
-        ViewFieldExtraData = 59,
-        WorkOrder = 60
     }
 
     /// <summary>
@@ -362,11 +322,6 @@ namespace ZALDETIA.View
         PurchasedParts = 21,
         QuoteHeader = 22,
         Trucks = 23,
-        ExtraData = 24,
-        Hidden = 25,
-        PurchasedPart = 26,
-        Text = 27,
-        XmlData = 28
     }
 
     /// <summary>
@@ -396,10 +351,6 @@ namespace ZALDETIA.View
         /// none.
         /// </summary>
         LineItemElseLineItemMaster = 5,
-        LastSavedVersion = 6,
-        Parts = 7,
-        PrimeContainer = 8,
-        Production = 9
     }
 
     public enum ViewImageType
@@ -460,10 +411,6 @@ namespace ZALDETIA.View
         Capacity = 8,
         Others = 9,
         None = -1,
-        ALL = 10,
-        Default = 11,
-        PRIVATE = 12,
-        SchedulerView = 13
     }
 
     /// <summary>
@@ -475,6 +422,5 @@ namespace ZALDETIA.View
         Branch = 1,
         Department = 2,
         Workstation = 3,
-        OuterJoin = 4
     }
 }

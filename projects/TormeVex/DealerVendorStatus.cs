@@ -2,7 +2,5 @@ namespace TormeVex
 {
     public enum DealerVendorStatus
     {
-        Active = 1,
-        Inactive = 2
     }
 }

@@ -2,7 +2,5 @@ namespace TormeVex
 {
     public enum DealerVendorType
     {
-        Supplier = 1,
-        Dealer = 2
     }
 }

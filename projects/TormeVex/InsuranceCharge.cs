@@ -18,7 +18,5 @@ namespace TormeVex
 
         public int ChargeID { get; set; }
 
-        public bool AppliedToInvoice { get; set; }
-        public double TotalCustomerPrice { get; set; }
     }
 }

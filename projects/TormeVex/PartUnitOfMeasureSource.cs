@@ -5,8 +5,6 @@ namespace TormeVex
     {
         Undefined,
         PartCutUnitOfMeasure,
-        NotSpecified,
-        CutLengthUnit = 3,
-        ResellUnit = 4
+        NotSpecified
     }
 }

@@ -3,7 +3,6 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
-using System.Linq;
 using System.Reflection;
 using TormeVex;
 using TormeVex.Quotation;
@@ -123,80 +122,14 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>A stored procedure call with its parameters, given as name and value pairs
-        /// (see AddParameters).</summary>
+        /// (a null value is sent as DBNull).</summary>
         protected SqlCommand Procedure(SqlConnection connection, string procedure, params object[] parameters)
         {
             SqlCommand command = new SqlCommand(procedure, connection) { CommandType = CommandType.StoredProcedure };
-            AddParameters(command, parameters);
+            for (int i = 0; i + 1 < parameters.Length; i += 2)
+                command.Parameters.AddWithValue((string)parameters[i], parameters[i + 1] ?? DBNull.Value);
             SetCommandTimeOut(ref command);
             return command;
-        }
-
-        /// <summary>
-        /// Adds the name and value pairs as the command's parameters: null is sent as DBNull, an enum as
-        /// its number, a list as its items joined by commas, and a model object as one parameter per
-        /// public property of a plain type, named after the property.
-        /// </summary>
-        public static void AddParameters(SqlCommand command, object[] parameters)
-        {
-            for (int i = 0; i + 1 < parameters.Length; i += 2)
-            {
-                string name = (string)parameters[i];
-                object value = parameters[i + 1];
-                if (value is Enum)
-                    value = Convert.ToInt32(value);
-                else if (value is System.Collections.IEnumerable && !(value is string) && !(value is byte[]))
-                    value = string.Join(",", ((System.Collections.IEnumerable)value).Cast<object>());
-                else if (value != null && !IsPlain(value.GetType()))
-                {
-                    foreach (PropertyInfo property in value.GetType().GetProperties(BindingFlags.Public | BindingFlags.Instance))
-                    {
-                        Type type = Nullable.GetUnderlyingType(property.PropertyType) ?? property.PropertyType;
-                        if (property.CanRead && property.GetIndexParameters().Length == 0 && (IsPlain(type) || type.IsEnum)
-                            && !command.Parameters.Contains("@" + property.Name))
-                            AddParameters(command, new object[] { "@" + property.Name, property.GetValue(value, null) });
-                    }
-                    continue;
-                }
-                command.Parameters.AddWithValue(name, value ?? DBNull.Value);
-            }
-        }
-
-        private static bool IsPlain(Type type)
-        {
-            return type.IsPrimitive || type == typeof(string) || type == typeof(DateTime) || type == typeof(Guid) || type == typeof(decimal) || type == typeof(byte[]);
-        }
-
-        /// <summary>The first row of the table as a T, or null (default) when it has none.</summary>
-        public static T First<T>(DataTable table) where T : new()
-        {
-            return table.Rows.Count == 0 ? default(T) : FillObject<T>(table.Rows[0]);
-        }
-
-        /// <summary>The first column of each row.</summary>
-        public static List<T> Column<T>(DataTable table)
-        {
-            List<T> list = new List<T>();
-            foreach (DataRow row in table.Rows)
-                list.Add(row.IsNull(0) ? default(T) : (T)(typeof(T) == typeof(Guid) ? new Guid(row[0].ToString()) : Convert.ChangeType(row[0], typeof(T), System.Globalization.CultureInfo.InvariantCulture)));
-            return list;
-        }
-
-        /// <summary>A list of the TList kind (a List of some item type) with one item per row (see FillObject).</summary>
-        public static TList Rows<TList>(DataTable table) where TList : System.Collections.IList, new()
-        {
-            TList list = new TList();
-            Type itemType = typeof(TList);
-            while (!(itemType.IsGenericType && itemType.GetGenericTypeDefinition() == typeof(List<>)))
-                itemType = itemType.BaseType;
-            itemType = itemType.GetGenericArguments()[0];
-            foreach (DataRow row in table.Rows)
-            {
-                object item = Activator.CreateInstance(itemType);
-                FillObject(item, row);
-                list.Add(item);
-            }
-            return list;
         }
 
         /// <summary>Runs a stored procedure of the scheduler database and returns its result sets.</summary>

@@ -1,5 +1,4 @@
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>Asks the program to show a purchase order; it answers with the form it shows, or null.</summary>
-    public delegate FormEditPurchaseOrder DisplayPurchaseOrderHandler(TormeVex.Purchasing.DisplayPurchaseOrderEventInfo PurchaseOrderInfo);
+    public delegate void DisplayPurchaseOrderHandler(object sender, System.EventArgs e);
 }

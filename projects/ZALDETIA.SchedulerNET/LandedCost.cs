@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using TormeVex.Purchasing;
 
 namespace ZALDETIA.SchedulerNET
 {
@@ -25,12 +24,7 @@ namespace ZALDETIA.SchedulerNET
         public decimal CalculatedCost { get; set; }
         public decimal TotalShipmentLandedCost { get; set; }
         public List<LandedCostFilter> Filters { get; set; } = new List<LandedCostFilter>();
-        public bool Overridden { get; set; }
-        public string PartInstructionForRateType { get; set; } = string.Empty;
-        public string PartInstructionForDistribution { get; set; } = string.Empty;
-        /// <summary>Set when a line lacks the part instruction the cost is rated or distributed by.</summary>
-        public string PartInstructionError { get; set; }
-        public Dictionary<PurchasedPartsGroup, decimal> DistributedCosts { get; set; } = new Dictionary<PurchasedPartsGroup, decimal>();
+        public Dictionary<PurchasedPart, decimal> DistributedCosts { get; set; } = new Dictionary<PurchasedPart, decimal>();
 
         /// <summary>The IDs of the purchase order lines the purchased-part-group filters point at.</summary>
         public List<string> PPGFilterIDs { get; private set; } = new List<string>();
@@ -39,15 +33,15 @@ namespace ZALDETIA.SchedulerNET
         /// Points each purchased-part-group filter at the (combined) line of the order identical to
         /// it, so the saved filters name the order's current lines.
         /// </summary>
-        public void UpdatePPGFilterIDs(List<PurchasedPartsGroup> Lines, bool IsStock)
+        public void UpdatePPGFilterIDs(List<PurchasedPart> CombinedParts, bool IsStock)
         {
             PPGFilterIDs = new List<string>();
             foreach (LandedCostFilter filter in Filters.Where(f => f.PPGFilter != null))
             {
-                PurchasedPartsGroup match = Lines.Find(p => PurchaseLib.PurchasedPartGroupsAreIdentical(p, filter.PPGFilter, IsStock));
+                PurchasedPart match = CombinedParts.Find(p => PurchaseLib.CheckIfPPsAreIdentical(p, filter.PPGFilter, IsStock));
                 if (match != null)
                     filter.PPGFilter = match;
-                PPGFilterIDs.Add(filter.PPGFilter.PurchasedPartsGroupID.ToString());
+                PPGFilterIDs.Add(filter.PPGFilter.ID);
             }
         }
 
@@ -55,7 +49,7 @@ namespace ZALDETIA.SchedulerNET
         {
             LandedCost clone = (LandedCost)MemberwiseClone();
             clone.Filters = new List<LandedCostFilter>(Filters);
-            clone.DistributedCosts = new Dictionary<PurchasedPartsGroup, decimal>(DistributedCosts);
+            clone.DistributedCosts = new Dictionary<PurchasedPart, decimal>(DistributedCosts);
             clone.PPGFilterIDs = new List<string>(PPGFilterIDs);
             return clone;
         }

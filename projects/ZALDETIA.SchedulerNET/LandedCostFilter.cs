@@ -16,7 +16,7 @@ namespace ZALDETIA.SchedulerNET
         public LandedCostRangeFilterMethod RangeFilterMethod { get; set; }
         public decimal? RangeMin { get; set; }
         public decimal? RangeMax { get; set; }
-        public TormeVex.Purchasing.PurchasedPartsGroup PPGFilter { get; set; }
+        public PurchasedPart PPGFilter { get; set; }
         public bool PPGFilterInclusive { get; set; } = true;
     }
 }

@@ -48,4 +48,10 @@ namespace DataDynamics.ActiveReports
         public Color ForeColor { get; set; } = Color.Black;
         public BarCodeStyle Style { get; set; }
     }
+
+    /// <summary>A band of the report holding controls.</summary>
+    public class Section
+    {
+        public Color BackColor { get; set; } = Color.Transparent;
+    }
 }

@@ -106,24 +106,6 @@ namespace DataDynamics.ActiveReports
         }
     }
 
-    /// <summary>A band of the layout (report header, page header, detail...) with the controls it holds, in layout order.</summary>
-    public class Section
-    {
-        public Section()
-        {
-            Controls = new List<ARControl>();
-        }
-
-        public string Name { get; set; }
-        public System.Drawing.Color BackColor { get; set; } = System.Drawing.Color.Transparent;
-        public List<ARControl> Controls { get; private set; }
-    }
-
-    /// <summary>The band printed once for each record.</summary>
-    public class Detail : Section
-    {
-    }
-
     /// <summary>A subreport control: the report named ReportName, once one is set in Report.</summary>
     public class SubReport
     {

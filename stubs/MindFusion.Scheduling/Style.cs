@@ -6,7 +6,5 @@ namespace MindFusion.Scheduling.WinForms
     public class Style
     {
         public Brush Brush { get; set; }
-
-        public System.Drawing.Font HeaderFont { get; set; }
     }
 }

@@ -21,9 +21,7 @@ namespace ZALDETIA.SchedulerNET
         Loaded = 2,
         Shipped = 3,
         InTransit = 4,
-        PartiallyDelivered = 5,
-        Completed = 6,
-        Open = 7
+        PartiallyDelivered = 5
     }
 
     // Shipping

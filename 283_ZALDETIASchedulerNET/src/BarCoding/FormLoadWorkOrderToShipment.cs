@@ -10,7 +10,6 @@ using ZALDETIA.ApplicationObject;
 using System.Data.SqlClient;
 using ZALDETIA.InventoryManager;
 using TormeVex;
-using AssemblySequence = TormeVex.Scheduling.AssemblySequence;
 namespace ZALDETIA.SchedulerNET.BarCoding
 {
 	/// <summary>

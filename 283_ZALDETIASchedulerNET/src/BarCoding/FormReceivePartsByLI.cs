@@ -604,11 +604,11 @@ namespace ZALDETIA.SchedulerNET.BarCoding
         /// </summary>
         private void SavePreferences()
         {
-            ZALDETIA.SchedulerNET.ScanPreferencesList prefs = new ZALDETIA.SchedulerNET.ScanPreferencesList();
+            ZALDETIA.Production.ScanPreferencesList prefs = new ZALDETIA.Production.ScanPreferencesList();
   
-            prefs.ScanPreferencesEnum = ZALDETIA.SchedulerNET.ScanPreferencesEnum.ReceivePartsByLI;
+            prefs.ScanPreferencesEnum = ZALDETIA.Production.ScanPreferencesEnum.ReceivePartsByLI;
 
-            ZALDETIA.SchedulerNET.ScanPreferences pref = new ZALDETIA.SchedulerNET.ScanPreferences();
+            ZALDETIA.Production.ScanPreferences pref = new ZALDETIA.Production.ScanPreferences();
             pref.Name = checkContinousLine.Text;
             pref.Value = Convert.ToString(checkContinousLine.Checked);
       
@@ -618,7 +618,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 
         private void LoadPreference() 
         {
-            ZALDETIA.SchedulerNET.ScanPreferencesList prefs = m_oDA.LoadPreferencesScanning(ZALDETIA.SchedulerNET.ScanPreferencesEnum.ReceivePartsByLI);
+            ZALDETIA.Production.ScanPreferencesList prefs = m_oDA.LoadPreferencesScanning(ZALDETIA.Production.ScanPreferencesEnum.ReceivePartsByLI);
             // If the stored value cannot be read, the error is swallowed and the designer default
             // (checked) stays.
             try

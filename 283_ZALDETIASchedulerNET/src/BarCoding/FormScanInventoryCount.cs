@@ -9,7 +9,6 @@ using System.Windows.Forms;
 using ZALDETIA.InventoryManager;
 using ZALDETIA.SchedulerNET.Properties;
 using InventoryCountUI;
-using Container = System.ComponentModel.Container;
 
 namespace ZALDETIA.SchedulerNET.BarCoding
 {

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using ZALDETIABox = TormeVex.ZALDETIABox;
 using Invoice = TormeVex.Invoicing.Invoice;
-using InvoiceList = ZALDETIA.SchedulerNET.InvoiceList;
+using InvoiceList = TormeVex.Invoicing.InvoiceList;
 using LIOrder = TormeVex.Invoicing.LIOrder;
 using TerminalServer = TormeVex.TerminalServer.TerminalServer;
 using CreditMemoItem = TormeVex.Invoicing.CreditMemoItem;

@@ -19,7 +19,6 @@ using ZALDETIA.SchedulerNET.BarCoding;
 using ZALDETIA.SchedulerNET.Properties;
 using ZALDETIA.TrackingShared;
 using ZALDETIA.View;
-using AssemblySequence = ZALDETIA.TrackingShared.AssemblySequence;
 
 namespace ZALDETIA.SchedulerNET.Tracking
 {

@@ -11,7 +11,6 @@ namespace TormeVex.DealerVendor
         public int ID { get; set; }
         public string Name { get; set; }
         public byte[] IconComp { get; set; }
-        public System.Drawing.Image Icon { get; set; }
         public bool LoginRemotely { get; set; }
         public string UserName { get; set; }
         public string Password { get; set; }

@@ -12,8 +12,6 @@ namespace TormeVex.Purchasing
         SpecialOrder,
         SpecialPartsOrder,
         Stock,
-        Vendor,
-        ItemMaster = 11,
-        Unit = 12
+        Vendor
     }
 }

@@ -10,8 +10,6 @@ namespace TormeVex.Quotation
         public string City { get; set; } = string.Empty;
         public string State { get; set; } = string.Empty;
         public string PostalCode { get; set; } = string.Empty;
-        /// <summary>The postal code, as the invoices name it.</summary>
-        public string ZipCode { get { return PostalCode; } set { PostalCode = value; } }
         public string Country { get; set; } = string.Empty;
         public string County { get; set; } = string.Empty;
         public string Phone { get; set; } = string.Empty;

@@ -5,7 +5,6 @@ namespace TormeVex.Scheduling
     {
         NotScheduled = 0,
         InProduction = 1,
-        Complete = 2,
-        ALL = 3
+        Complete = 2
     }
 }

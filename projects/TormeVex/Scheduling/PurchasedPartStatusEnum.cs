@@ -46,11 +46,6 @@ namespace TormeVex.Scheduling
         Reviewed,
         STARTED,
         UNRECEIVED,
-        Void,
-        NOT_YET_IN_PURCHASE_PROCESS = 45,
-        PARTIALLY_RECEIVED = 46,
-        PO_CANCELED = 47,
-        RECEIVED_ITEMS = 48,
-        UnApproved = 49
+        Void
     }
 }

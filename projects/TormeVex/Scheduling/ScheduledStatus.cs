@@ -30,10 +30,6 @@ namespace TormeVex.Scheduling
         Complete,
         None,
         UnScheduled,
-        Released,
-        Finished = 26,
-        InProcess = 27,
-        NotStarted = 28,
-        OnHold = 29
+        Released
     }
 }

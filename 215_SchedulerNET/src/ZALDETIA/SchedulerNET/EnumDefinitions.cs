@@ -9,8 +9,6 @@ namespace ZALDETIA.SchedulerNET
         None = 0,
         SoftStop = 1,
         HardStop = 2,
-        BlockOperation = 3,
-        NoAlert = 4
     }
 
 	public enum ScanAssemblyToShipmentLoadChildDefaultValues : int
@@ -20,8 +18,6 @@ namespace ZALDETIA.SchedulerNET
 		/// </summary>
 		Checked = 0,
 		Unchecked = 1,
-		DoNotLoadChildren = 2,
-		LoadChildren = 3
 	}
 
 	public enum ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues : int
@@ -29,9 +25,6 @@ namespace ZALDETIA.SchedulerNET
 		Visible = 0,
 		Locked = 1,
 		Hidden = 2,
-		AlwaysHidden = 3,
-		AlwaysUncheckable = 4,
-		SelectedCheckable = 5
 	}
 		
 }

@@ -18,7 +18,6 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.View;
 using Convert = System.Convert;
-using Branch = ZALDETIA.InventoryManager.Branch;
 
 namespace ZALDETIA.ItemMasterControl
 {

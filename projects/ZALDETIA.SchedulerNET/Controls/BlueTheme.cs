@@ -1,7 +1,0 @@
-namespace ResourceSchedulingThemes
-{
-    /// <summary>The blue look of the scheduling calendars.</summary>
-    public class BlueTheme : MindFusion.Scheduling.WinForms.Theme
-    {
-    }
-}
