@@ -34,6 +34,7 @@ namespace ZALDETIA.SchedulerNET
             MainMenuStrip = menuScreens;
 
             AddScreen("Schedules", "Monitor Complete Queue", () => { FormMonitorCompleteQueue form = new FormMonitorCompleteQueue(); form.Initialize(m_oDataAccess); return form; });
+            AddScreen("Schedules", "Work Calendar", () => { FormWorkCalendar form = new FormWorkCalendar(); form.Initialize(m_oDataAccess); return form; });
             AddScreen("Purchasing", "Landed Cost Templates", () => { FormLandedCostTemplates form = new FormLandedCostTemplates(); form.Initialize(m_oDataAccess, m_oAppObject, Icon); return form; });
         }
 

@@ -6,5 +6,7 @@ namespace MindFusion.Scheduling.WinForms
     public class Style
     {
         public Brush Brush { get; set; }
+
+        public System.Drawing.Font HeaderFont { get; set; }
     }
 }
