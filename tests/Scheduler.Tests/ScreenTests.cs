@@ -1,0 +1,143 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using MindFusion.Scheduling.WinForms;
+using TormeVex.Scheduling;
+using TormeVex.Security;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.User;
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    /// <summary>Stands in for the scheduler database: answers the screens' calls with the rows a test gives and keeps what they write.</summary>
+    public class ScreenData : BaseDataAccess
+    {
+        public Dictionary<DateTime, List<int>> ScheduleExclusions = new Dictionary<DateTime, List<int>>();
+        public List<string> Writes = new List<string>();
+        public DataTable CompleteQueue = Table("WorkOrderNumber", "ShipmentNumber", "QuoteNumber", "AssemblyInstanceNumber", "PartSequenceNumber",
+            "UpdateChildAssemblies", "Report", "DateScanned", "HasErrors", "IndexKey", "LockID", "NumAttempts");
+
+        public static DataTable Table(params string[] columns)
+        {
+            DataTable table = new DataTable();
+            foreach (string column in columns)
+                table.Columns.Add(column);
+            return table;
+        }
+
+        public override List<MasterSchedule> GetMasterSchedules()
+        {
+            return new List<MasterSchedule> { new MasterSchedule { ScheduleID = 3, Name = "Doors" }, new MasterSchedule { ScheduleID = 7, Name = "Windows" } };
+        }
+
+        public override Dictionary<DateTime, List<int>> GetExclusionDatesForMasterSchedules(DateTime StartDate, DateTime EndDate)
+        {
+            return ScheduleExclusions.Where(d => d.Key >= StartDate && d.Key <= EndDate).ToDictionary(d => d.Key, d => d.Value);
+        }
+
+        public override List<DateTime> GetExclusionDates(DateTime StartDate, DateTime EndDate)
+        {
+            return new List<DateTime>();
+        }
+
+        public override DataTable GetExclusionDateHistory()
+        {
+            return Table("Date", "Entry", "UserName");
+        }
+
+        public override void UpdateExclusionDates(bool Include, DateTime Date, DateTime StartDate, DateTime EndDate, string Days, Guid UserID, List<int> ScheduleIDs)
+        {
+            Writes.Add((Include ? "include " : "exclude ") + StartDate.ToString("MM/dd") + "-" + EndDate.ToString("MM/dd") + " days " + Days + " schedules " + string.Join(",", ScheduleIDs));
+        }
+
+        public override DataTable GetScanWorkOrderCompleteQueueInfo()
+        {
+            return CompleteQueue;
+        }
+
+        public override DataTable GetScanAssemblyQueueInfo()
+        {
+            return Table("WorkOrderNumber", "QuoteNumber", "DateScanned", "HasErrors", "IndexKey", "LockID", "NumberOfAttempts");
+        }
+    }
+
+    /// <summary>The main window's screens, each made and set up through its own Initialize, on data handed in.</summary>
+    public class ScreenTests : IDisposable
+    {
+        private readonly string m_sFolder = Path.Combine(Path.GetTempPath(), "scheduler-screens-" + Guid.NewGuid().ToString("N"));
+        private readonly ScreenData m_oData = new ScreenData();
+        private readonly FormScheduler m_oWindow;
+
+        public ScreenTests()
+        {
+            Directory.CreateDirectory(m_sFolder);
+            new Encryption().Encrypt("<scheduler><config /></scheduler>", Path.Combine(m_sFolder, "scheduler.config.enc"));
+            SchedulerConfiguration config = new SchedulerConfiguration(m_sFolder, "");
+            clsUser user = new clsUser { UserName = "planner", UserID = Guid.NewGuid() };
+            m_oData.Initialize("", "", "", Guid.Empty, config, user, "");
+            m_oWindow = new FormScheduler(new clsApplicationObject { User = user, AppConfig = new clsApplicationConfiguration() }, m_oData, config);
+            m_oWindow.Show();
+        }
+
+        public void Dispose()
+        {
+            m_oWindow.Dispose();
+            Directory.Delete(m_sFolder, true);
+        }
+
+        private static T Find<T>(Control parent, string name) where T : Control
+        {
+            return (T)parent.Controls.Find(name, true).Single();
+        }
+
+        [Fact]
+        public void TheWorkCalendarMarksTheMonthsExcludedDaysAndExcludesTheChosenWeekDaysForASchedule()
+        {
+            DateTime first = new DateTime(DateTime.Today.Year, DateTime.Today.Month, 1);
+            m_oData.ScheduleExclusions.Add(first, new List<int>());
+            m_oData.ScheduleExclusions.Add(first.AddDays(1), new List<int> { 7 });
+
+            using (Form calendarForm = (Form)m_oWindow.OpenScreen("Schedules/Work Calendar"))
+            {
+                Calendar month = Find<Calendar>(calendarForm, "mfMonth");
+                Assert.Equal(Color.FromArgb(unchecked((int)0xFFF08080)), month.DayStyles.Single(s => s.From == first).Style.Brush.Color);
+                Assert.Equal(Color.FromArgb(unchecked((int)0xFFF08000)), month.DayStyles.Single(s => s.From == first.AddDays(1)).Style.Brush.Color);
+
+                Find<RadioButton>(calendarForm, "optExclude").Checked = true;
+                Find<ComboBox>(calendarForm, "cboDateType").SelectedIndex = 1;
+                Find<DateTimePicker>(calendarForm, "dtpFrom").Value = new DateTime(2026, 3, 2);
+                Find<DateTimePicker>(calendarForm, "dtpTo").Value = new DateTime(2026, 3, 27);
+                Find<CheckBox>(calendarForm, "chkMonday").Checked = true;
+                Find<CheckBox>(calendarForm, "chkFriday").Checked = true;
+                Find<CheckedListBox>(calendarForm, "checkedListBoxSchedules").SetItemChecked(2, true);
+                Find<Button>(calendarForm, "btnAdd").PerformClick();
+            }
+
+            Assert.Equal(new[] { "exclude 03/02-03/27 days 2,6 schedules 7" }, m_oData.Writes);
+        }
+
+        [Fact]
+        public void TheCompleteQueueListsAQueuedWorkOrderWithItsChildAssembliesFlag()
+        {
+            DataRow row = m_oData.CompleteQueue.NewRow();
+            row["WorkOrderNumber"] = "WO-1001";
+            row["UpdateChildAssemblies"] = "true";
+            row["NumAttempts"] = "0";
+            row["HasErrors"] = "false";
+            m_oData.CompleteQueue.Rows.Add(row);
+
+            using (Form queue = (Form)m_oWindow.OpenScreen("Schedules/Monitor Complete Queue"))
+            {
+                DataGridViewRow workOrder = Find<DataGridView>(queue, "dgvWorkOrders").Rows[0];
+                Assert.Equal("WO-1001", workOrder.Cells["colWorkOrder"].Value);
+                Assert.Equal("Yes", workOrder.Cells["colChildAssm"].Value);
+            }
+        }
+    }
+}

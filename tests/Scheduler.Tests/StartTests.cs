@@ -1,0 +1,82 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using TormeVex.Security;
+using Xunit;
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    /// <summary>
+    /// Scheduler.exe's start on a client folder whose BraberenIP.config points at the web services'
+    /// stand-in, where planner (password secret) may sign in.
+    /// </summary>
+    public class StartTests : IDisposable
+    {
+        private readonly string m_sFolder = Path.Combine(Path.GetTempPath(), "scheduler-start-" + Guid.NewGuid().ToString("N"));
+        private readonly string m_sData = Path.Combine(Path.GetTempPath(), "scheduler-webservices-" + Guid.NewGuid().ToString("N"));
+        private readonly HttpListener m_oServer;
+
+        public StartTests()
+        {
+            TcpListener free = new TcpListener(IPAddress.Loopback, 0);
+            free.Start();
+            int port = ((IPEndPoint)free.LocalEndpoint).Port;
+            free.Stop();
+            Directory.CreateDirectory(m_sFolder);
+            Directory.CreateDirectory(m_sData);
+            File.WriteAllText(Path.Combine(m_sData, "Users.xml"), "<Users><User Name=\"planner\" Password=\"secret\" ID=\"" + Guid.NewGuid() + "\" /></Users>");
+            m_oServer = new BaseCampWebServices.Program(m_sData).Start("http://127.0.0.1:" + port + "/");
+            File.WriteAllText(Path.Combine(m_sFolder, "BraberenIP.config"),
+                "<config><servers RemoteServer1=\"http://127.0.0.1:" + port + "\" QuoteService=\"/QuoteService.asmx\" /></config>");
+            new Encryption().Encrypt("<scheduler><config ProgrammingPointAssembly=\"ZALDETIA.SchedulerNET\" /></scheduler>", Path.Combine(m_sFolder, "scheduler.config.enc"));
+        }
+
+        public void Dispose()
+        {
+            m_oServer.Close();
+            Directory.Delete(m_sFolder, true);
+            Directory.Delete(m_sData, true);
+        }
+
+        [Fact]
+        public void WithSkipAutoloaderTheUserSignsInAndTheMainWindowOffersTheScreens()
+        {
+            FormScheduler window;
+            string error = Program.Start(new[] { "planner", "secret", "_", "SkipAutoloader" }, m_sFolder, out window);
+
+            Assert.Null(error);
+            using (window)
+                Assert.Contains("Schedules/Work Calendar", window.Screens);
+        }
+
+        [Fact]
+        public void AWrongPasswordStopsTheStart()
+        {
+            FormScheduler window;
+            string error = Program.Start(new[] { "planner", "guess", "_", "SkipAutoloader" }, m_sFolder, out window);
+
+            Assert.StartsWith("The user name or password is not valid", error);
+            Assert.Null(window);
+        }
+
+        [Fact]
+        public void WithoutSkipAutoloaderTheFoldersAutoloaderMustBeThere()
+        {
+            FormScheduler window;
+            string error = Program.Start(new[] { "planner", "secret", "_" }, m_sFolder, out window);
+
+            Assert.Contains("Autoloader is missing", error);
+        }
+
+        [Fact]
+        public void ACredentialsServerThatDoesNotAnswerStopsTheStart()
+        {
+            FormScheduler window;
+            string error = Program.Start(new[] { "_", "_", "_", "SkipAutoloader", "CredentialsServer:NoSuchPipe" }, m_sFolder, out window);
+
+            Assert.StartsWith("The credentials server nosuchpipe did not answer", error);
+        }
+    }
+}
