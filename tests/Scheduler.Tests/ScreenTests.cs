@@ -61,6 +61,40 @@ namespace ZALDETIA.SchedulerNET.Tests
             return CompleteQueue;
         }
 
+        public DataTable DiscountTemplates = VendorDiscountTable();
+        public List<DataRow> SavedTemplates = new List<DataRow>();
+
+        public static DataTable VendorDiscountTable()
+        {
+            DataTable table = new DataTable();
+            table.Columns.Add("VendorDiscountTemplateID", typeof(int));
+            table.Columns.Add("Name");
+            table.Columns.Add("Description");
+            table.Columns.Add("DiscountType", typeof(byte));
+            table.Columns.Add("Amount", typeof(decimal));
+            table.Columns.Add("RateType", typeof(byte));
+            table.Columns.Add("PartInstructionForRateType");
+            table.Columns.Add("DiscountOrder", typeof(int));
+            table.Columns.Add("EffectiveDate", typeof(DateTime));
+            table.Columns.Add("ExpirationDate", typeof(DateTime));
+            table.Columns.Add("AlwaysApply", typeof(bool));
+            table.Columns.Add("CalculateAcrossShipment", typeof(bool));
+            table.Columns.Add("IsDeleted", typeof(bool));
+            return table;
+        }
+
+        public override DataTable GetVendorDiscountTemplates()
+        {
+            DataTable copy = DiscountTemplates.Copy();
+            copy.AcceptChanges();
+            return copy;
+        }
+
+        public override void SaveVendorDiscountTemplates(DataTable Templates)
+        {
+            SavedTemplates.AddRange(Templates.Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Unchanged));
+        }
+
         public override DataTable GetScanAssemblyQueueInfo()
         {
             return Table("WorkOrderNumber", "QuoteNumber", "DateScanned", "HasErrors", "IndexKey", "LockID", "NumberOfAttempts");
@@ -120,6 +154,33 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
 
             Assert.Equal(new[] { "exclude 03/02-03/27 days 2,6 schedules 7" }, m_oData.Writes);
+        }
+
+        [Fact]
+        public void TheVendorDiscountTemplatesHideExpiredOnesAndSaveANewAutoTemplate()
+        {
+            m_oData.DiscountTemplates.Rows.Add(1, "Volume", "Volume discount", (byte)VendorDiscountType.Auto, 2m, (byte)VendorDiscountRateType.Auto, null, 1, null, null, false, false, false);
+            m_oData.DiscountTemplates.Rows.Add(2, "Spring", "Spring promotion", (byte)VendorDiscountType.Manual, null, null, null, 2, null, DateTime.Today.AddDays(-1), false, false, false);
+
+            using (Form templates = (Form)m_oWindow.OpenScreen("Purchasing/Vendor Discount Templates"))
+            {
+                DataGridView grid = Find<DataGridView>(templates, "dgvTemplates");
+                Assert.Equal(new object[] { "Volume" }, grid.Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow).Select(r => r.Cells["Name"].Value));
+
+                Find<ToolStrip>(templates, "toolStrip1").Items["tsbAdd"].PerformClick();
+                DataRow added = ((DataTable)grid.DataSource).Rows.Cast<DataRow>().Single(r => r.RowState == DataRowState.Added);
+                added["Name"] = "Freight";
+                added["Description"] = "Freight allowance";
+                added["DiscountType"] = (byte)VendorDiscountType.Auto;
+                added["Amount"] = 1.5m;
+                added["RateType"] = (byte)VendorDiscountRateType.PartNumber;
+                Find<Button>(templates, "btnSave").PerformClick();
+            }
+
+            DataRow saved = m_oData.SavedTemplates.Single(r => r.RowState == DataRowState.Added);
+            Assert.Equal("Freight", saved["Name"]);
+            Assert.Equal(-1, saved["DiscountOrder"]);
+            Assert.Equal(false, saved["IsDeleted"]);
         }
 
         [Fact]
