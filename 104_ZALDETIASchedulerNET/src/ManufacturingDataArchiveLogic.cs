@@ -92,7 +92,7 @@ namespace ZALDETIA.SchedulerNET
             if (!string.IsNullOrEmpty(ArchiveLinkedServer))
                 sArchiveDatabaseWithLinkedServer = ArchiveLinkedServer + "." + ArchiveDatabaseName;
 
-            List<TableToArchive> lstTablesToArchive = await TableToArchive.GetTablesToArchive(ArchiveDatabaseConnection, BraberenOrFENMERODatabaseConnection, true).ConfigureAwait(false);
+            List<TableToArchive> lstTablesToArchive = await Task.Run(() => TableToArchive.GetTablesToArchive(ArchiveDatabaseConnection, BraberenOrFENMERODatabaseConnection, true)).ConfigureAwait(false);
             int i;
             // Finds the count of leading entries in the generation list whose Generation has a
             // value; only indexes below that count get a driving-table variable. The loop indexes

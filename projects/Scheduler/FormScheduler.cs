@@ -35,6 +35,7 @@ namespace ZALDETIA.SchedulerNET
 
             AddScreen("Schedules", "Monitor Complete Queue", () => { FormMonitorCompleteQueue form = new FormMonitorCompleteQueue(); form.Initialize(m_oDataAccess); return form; });
             AddScreen("Schedules", "Work Calendar", () => { FormWorkCalendar form = new FormWorkCalendar(); form.Initialize(m_oDataAccess); return form; });
+            AddScreen("Schedules", "Data Archive", () => new FormDataArchive(m_oDataAccess, m_oConfig));
             AddScreen("Purchasing", "Landed Cost Templates", () => { FormLandedCostTemplates form = new FormLandedCostTemplates(); form.Initialize(m_oDataAccess, m_oAppObject, Icon); return form; });
             AddScreen("Purchasing", "Vendor Discount Templates", () => { FormVendorDiscountTemplates form = new FormVendorDiscountTemplates(); form.Initialize(m_oDataAccess, Icon); return form; });
         }

@@ -184,6 +184,14 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void TheDataArchiveRefusesToOpenWithoutTheArchiveDatabaseSettings()
+        {
+            Exception refused = Assert.Throws<Exception>(() => m_oWindow.OpenScreen("Schedules/Data Archive"));
+
+            Assert.Contains("ArchiveConnectionString", refused.Message);
+        }
+
+        [Fact]
         public void TheCompleteQueueListsAQueuedWorkOrderWithItsChildAssembliesFlag()
         {
             DataRow row = m_oData.CompleteQueue.NewRow();
