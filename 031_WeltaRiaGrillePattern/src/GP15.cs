@@ -3,11 +3,6 @@ using System;
 using System.Drawing;
 using System.Drawing.Drawing2D;
 using System.Runtime.InteropServices;
-using Interface;
-using WeltaRia.CommonInterface;
-using ZALDETIA.Windows.Common;
-using ZALDETIA.Windows.WindowShapes;
-using ZALDETIA.Windows.Framing;
 using Microsoft.VisualBasic.CompilerServices;
 using WeltaRia;
 

@@ -3,25 +3,6 @@ using System.Drawing;
 using System.Linq;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using ZALDETIA.Geometry;
-using ZALDETIA.Instruments;
-using ZALDETIA.Language;
-using ZALDETIA.Services;
-using ZALDETIA.Services.AbstractActivations;
-using ZALDETIA.Services.WebMail;
-using ZALDETIA.PriceGlass;
-using WeltaRia.CommonLibrary;
-using WeltaRia.ClassLibrary;
-using WeltaRia.AFieldTable;
-using WeltaRia.Interface;
-using WeltaRia.Services;
-using WeltaRia.ManualNatural;
-using WeltaRia.AViewMain;
-using WeltaRia.TempGrilleForm;
-using ZALDETIA.Format;
-using ZALDETIA.ExportFramework;
-using Glass = WeltaRia.ClassLibrary.Glass;
-using ZALDETIA.ProductionFramework;
 namespace WeltaRia.GrillePattern
 {
     public partial class GP13 : clsGrillePattern

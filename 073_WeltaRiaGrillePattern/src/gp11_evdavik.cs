@@ -3,9 +3,7 @@ namespace WeltaRia.GrillePattern
 	using System;
 	using System.Diagnostics;
 	using System.Runtime.InteropServices;
-	using ZALDETIA.Contracts;
 	using TormeVex;
-	using WeltaRia.Business;
 	using Microsoft.VisualBasic;
 	using static Microsoft.VisualBasic.CompilerServices.Operators;
 	using Microsoft.VisualBasic.CompilerServices;

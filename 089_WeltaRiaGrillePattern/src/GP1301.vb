@@ -263,7 +263,7 @@ Public Class GP1301
       If Window.LibraryObject.RunPKLibraryClassFunction(200, "CSSharedFunctions", "QATranslate_IsTranslateAllowed", New Object() {Window, 63}) Then
         q.AnsweredBy = AnsweredBy.BackEnd
       End If
-      If (Window.LibraryObject.RunPKLibraryClassFunction(200, "CSSharedFunctions", "DynamicDefaulting_IsAnsweredByValid_Question", New Object() {q, Window}) Or q.AnsweredBy = WeltaRia.AnsweredBy.User) Then
+      If (Window.LibraryObject.RunPKLibraryClassFunction(200, "CSSharedFunctions", "DynamicDefaulting_IsAnsweredByValid_Question", New Object() {q, Window}) Or q.AnsweredBy = AnsweredBy.User) Then
         Dim strDefaultVal As String = ""
         ' "Typical 1" is offered as the default only when that answer exists and is still visible
         ' after the filtering above.

@@ -4,7 +4,7 @@ Imports ZALDETIA.PatternLibrary
 Imports System.Drawing
 
 Public Class GP1325
-    Inherits WeltaRia.RectangleBasePattern
+    Inherits RectangleBasePattern
 
     Public Sub New()
     End Sub
@@ -19,7 +19,7 @@ Public Class GP1325
         Next
     End Sub
 
-    Public Overrides Sub SetJoineryTypeForPattern(ByVal SourceWindow As WeltaRia.AWindow, ByVal SourceGlass As WeltaRia.Glass, ByRef JoineryI As ZALDETIA.BasePatternLibrary.JoineryInfo)
+    Public Overrides Sub SetJoineryTypeForPattern(ByVal SourceWindow As WeltaRia.AWindow, ByVal SourceGlass As WeltaRia.Glass, ByRef JoineryI As BasePatternLibrary.JoineryInfo)
         ' The base call runs first so the assignments below override whatever it sets.
         MyBase.SetJoineryTypeForPattern(SourceWindow, SourceGlass, JoineryI)
         ' JoineryI must be a JoineryInfoRectangle, or this conversion throws.

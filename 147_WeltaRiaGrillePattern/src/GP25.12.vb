@@ -8,7 +8,7 @@ Imports WeltaRia.Enumerations
 
 
 Partial Public Class GP25
-       Inherits WeltaRia.GrillePattern.clsGrillePattern
+       Inherits clsGrillePattern
 
 
 #Region "   Grille Geometery Generators   "

@@ -1,5 +1,4 @@
 Imports System.Math
-Imports Interop.ParadigmPlus
 
 
 Partial Public Class GP25

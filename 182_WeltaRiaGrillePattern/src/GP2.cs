@@ -1,5 +1,4 @@
 using TormeVex;
-using WeltaRia.RenderGlobals;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using System;

@@ -1,6 +1,4 @@
 using TormeVex;
-using ZALDETIA.WindowClassLibrary;
-using ZALDETIA.ScriptLibrary;
 using System;
 using System.Collections;
 using Microsoft.VisualBasic;

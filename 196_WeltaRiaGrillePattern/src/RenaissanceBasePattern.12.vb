@@ -21,6 +21,8 @@ Partial Public MustInherit Class RenaissanceBasePattern
         Centered = 0
         AboveCorner = 1
         BelowCorner = 2
+        SpokeIsMiter
+        SpokeIsFishMouth
     End Enum
 
     Public Enum HorizontalDivisionReference As Integer
@@ -113,6 +115,10 @@ Partial Public MustInherit Class RenaissanceBasePattern
         HeadSideMitered_SpokeLappedToHead = 4
         HeadSideMitered_SpokeMiteredToCenter = 5
         SideSpokeMitered_HeadLappedToSpoke = 6
+        CornerIsBlock
+        MeetTriCornerInCenter
+        TriCornerBacksToRailGap
+        MeetCornerAtCenterWithoutBlock
     End Enum
 
     Public Enum VerticalAlignmentOptions As Integer

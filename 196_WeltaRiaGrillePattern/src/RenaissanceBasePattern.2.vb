@@ -21,7 +21,7 @@ Partial Public MustInherit Class RenaissanceBasePattern
     'Modifications (Date, Reason)
     ' 04/21/06 Updated to include half round and circle pattern style
     '-----------------------------------------------------------------
-    Private Sub CalcNumLites(ByVal oGlass As WeltaRia.Glass,
+    Private Overloads Sub CalcNumLites(ByVal oGlass As WeltaRia.Glass,
                     ByVal NumWide As Integer, ByVal NumHigh As Integer, ByVal NumRadius As Integer,
                     ByVal NumSpokes As Integer,
                     ByRef PatternConfiguration As PatternConfiguration, ByRef NumberOfLites As Integer,

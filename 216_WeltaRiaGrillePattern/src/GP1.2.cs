@@ -1,19 +1,10 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using ZALDETIA.Language;
-using WeltaRia.Common.BackEndSearch;
-using WindowClassLibrary;
-using ZALDETIA.Data;
-using WeltaRia.Common.clsMathcoreCommon;
-using WeltaRia.Common;
-using ZALDETIANet3;
-using ZALDETIA.Services;
-using ZALDETIA.InterfaceControls;
 
 namespace WeltaRia.GrillePattern
 {
-    public class GP1 : clsGrillePattern
+    public partial class GP1 : clsGrillePattern
     {
         /// <summary>
         /// Picks the default lite pattern for the "Typical" entry from unit type, vinyl check,

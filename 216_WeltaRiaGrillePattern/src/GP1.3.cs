@@ -9,7 +9,7 @@ namespace WeltaRia.GrillePattern
     /// Grille pattern rules for this product range. Given a pattern name and a glass pane, works
     /// out the default number of lites across and down.
     /// </summary>
-    public class GP1 : clsGrillePattern
+    public partial class GP1 : clsGrillePattern
     {
         /// <summary>
         /// Sets iStdNumWide and iStdNumHigh by ref. A pattern that matches no case, and "3W2",

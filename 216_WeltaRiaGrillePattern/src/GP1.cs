@@ -3,9 +3,6 @@ using System.Collections.Generic;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using TormeVex;
-using ZALDETIA.DataAccessInterface;
-using WeltaRia.WindowClassLibrary;
-using ZALDETIA.WindowClassLibrary;
 
 
 namespace WeltaRia.GrillePattern

@@ -2,11 +2,6 @@ using System;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
 
-using WeltaRia.Interface;
-using WeltaRia.ClassLibrary;
-using WeltaRia.CommonLibrary;
-using WeltaRia.DataAccessInterface;
-using WeltaRia.RenderControl;
 
 namespace WeltaRia.GrillePattern
 {
@@ -20,9 +15,9 @@ namespace WeltaRia.GrillePattern
         /// left unused.
         /// </summary>
         private void ValidateSpecifyOptions(
-            WeltaRia.ClassLibrary.Glass  oGlass , 
-            WeltaRia.ClassLibrary.Question  oChangedQ = null, 
-            WeltaRia.ClassLibrary.Question  oPrevChangedQ = null)
+            Glass  oGlass , 
+            Question  oChangedQ = null, 
+            Question  oPrevChangedQ = null)
 		{
 			float DOLeft = 0, DOTop = 0, DORight = 0, DOBottom = 0, f_MaxBarThickness = 0;
 			bool[] b_Vchg = null;

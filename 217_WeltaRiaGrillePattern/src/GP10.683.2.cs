@@ -1,7 +1,3 @@
-using WeltaRiaLIB;
-using WeltaRia.CommonDatabase;
-using WeltaRia.DataAccess;
-using WeltaRia.DataAccessLIB;
 
 namespace WeltaRia.GrillePattern
 {
@@ -36,8 +32,8 @@ namespace WeltaRia.GrillePattern
             public float CopingOffsetSill;
             public float CopingOffsetHead;
             public DivisionStartPointEnum CopingStartPoint;
-            public ZALDETIA.Grille.Glass Glass;
-            public ZALDETIA.Grille.Group.GrilleBarList GBList;
+            public Glass Glass;
+            public GrilleBarList GBList;
             public SurroundSettings SurroundSettings;
         }
     }

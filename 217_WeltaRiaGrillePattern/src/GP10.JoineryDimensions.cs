@@ -5,13 +5,6 @@ using System.Linq;
 using System.Drawing;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using Interfaces = ZALDETIA.Interface;
-using Interface = ZALDETIA.Interface;
-using widow_calls = ZALDETIA.widow_calls;
-using Reporting = ZALDETIA.Interface.Reporting;
-using WindowOrder = ZALDETIA.Interface.WindowOrder;
-using QuestionEngine = ZALDETIA.Interface.QuestionInterface;
-using DataAccessInterface;
 namespace WeltaRia.GrillePattern
 {
     public partial class GP10 : clsGrillePattern
@@ -792,7 +785,7 @@ namespace WeltaRia.GrillePattern
         }
 
         // returns array of spoke angles
-        private string LookupStandardSpokeAngles(int NumSpokes, AWindow Currentwindow, Glass CurrentGlass, widow_calls.WindowTypes oGlassShape)
+        private string LookupStandardSpokeAngles(int NumSpokes, AWindow Currentwindow, Glass CurrentGlass, WindowTypes oGlassShape)
         {
             string sSpokeType;
             string sLookupCriteria1, sLookupCriteria2, sLookupCriteria3;

@@ -2,25 +2,9 @@ using System;
 using System.Linq;
 using System.Collections;
 using System.Collections.Generic;
-using ZALDETIA.BarData;
-using ZALDETIA.GlassData;
-using ZALDETIA.Pattern;
-using ZALDETIA.Pattern.Sunburst;
-using ZALDETIA.PrairieData;
-using ZALDETIA.QTSData;
-using ZALDETIA.RadiusArchData;
-using ZALDETIA.SegmentData;
-using ZALDETIA.RenderControl;
-using ZALDETIA.WindowLibrary;
-using ZALDETIA.WindowTypes;
-using ZALDETIA.WindowTypes.WindowData;
-using ZALDETIA.WindowTypes.AllWindowsLibrary;
-using ZALDETIA.WindowTypes.EllipticalData;
-using ZALDETIA.ConstructionTypes;
 using TormeVex;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using Windows;
 
 namespace WeltaRia.GrillePattern
 {

@@ -113,16 +113,78 @@ Public MustInherit Class BasePatternLibrary
         Gothic = 13
         Special = 20
         Custom = 99
+        bptRenaissance
+        PRAIRIE_BASED
+        GothicBase
     End Enum
     Public Enum WideHighReference
         Daylight_Opening = 0
         Number_Of_Bars = 1
+        Window_Openning
+        Lites
+        Hubs
+        Outside_to_Outside
+        OuterFrame
+        RoughOpening
+        CenterLinetoCenterLine
+        WidthHeightOutside
+        WideHighSections
+        DOReference
+        Unit
+        DLO
+        DivisionLine
+        Bars
+        knOutside
+        knFrame
+        Adjacent
+        Opposite
+        OpeningHeight
+        AlongTheSide
+        BarCount
+        TOTAL
+        AddOneWideReference
+        eDO
+        Width
+        Height
+        DormerCenter
+        High
+        Low
+        Outside
+        Center
+        Side
+        High_HorzDiv_At_Left
+        High_HorzDiv_At_Center
+        HighSide
+        Lite
+        Division
+        FromEdge
+        HighisInclusive
+        HighisExclusive
+        Glass
+        Inside
+        Visiblecount
+        BasedonVisible
+        Deleaded
+        CParallel
+        LParallel
+        Interior_Openings
+        IGUs
+        DOs
+        Wide
+        RabbetInside
     End Enum
 
     Public Enum RoundEnum
         RoundAllValues = 0
         OnlyRoundUnchangedValues = 1
         NoRound = 2
+        Tenth
+        Nearest
+        Range
+        LESSTHANEQUAL
+        ToEvenHoles
+        RoundableOnly
+        LastNumberChanged
     End Enum
 
     ''' <summary>Enumeration to determine if Custom Specify should be used vertically, horizontally or both directions
@@ -131,6 +193,16 @@ Public MustInherit Class BasePatternLibrary
         LeftToRight_BottomToTop_Only = 0
         LeftToRight_TopToBottom_Only = 1
         All = 2
+        LTR_BTT_ONLY
+        LTR_TTB_ONLY
+        lefttoright_bottomtotop
+        lefttoright_toptobottom
+        UpToDown
+        DowntoUp
+        LeftToRightBottomToTopOnly
+        LeftToRightTopToBottomOnly
+        LowerLeftOnly
+        UpperLeftOnly
     End Enum
     ''' <summary>BringThrough options specify if the specify numbers in a direction must match for Bring Throughs or if they can differ by direction. MustMatch forces vertical bits to agree for horz bar bring through etc.
     ''' </summary>
@@ -138,6 +210,20 @@ Public MustInherit Class BasePatternLibrary
         MustMatch = 0
         HorizontalVaries = 1
         VerticalVaries = 2
+        Corners_Only
+        EquallySpaced
+        BringThroughBoth
+        BringThroughVertical
+        BringThroughHorizontal
+        To_Frame
+        Stop_at_First_Bar
+        None
+        BothHorAndVertBars
+        HorizontalBarsOnly
+        VerticalBarsOnly
+        AlignDaylightOpenings
+        BringThroughEntireGrille
+        NoBringThrough
     End Enum
     ''' <summary>Enumeration used to determine what start point to use when dividing the glass/daylight opening. 
     ''' Prior to anything somewhere in (maybe) Paradigm (win.vb\GetDOSegments or GetGlassSegments) used the offset argument in the point argument to adjust the start point instead of using the Offset argument to shrink the resulting polygon.
@@ -150,11 +236,94 @@ Public MustInherit Class BasePatternLibrary
         ''' </summary>
         Daylight_Opening = 0
         Glass = 1
+        LeftTop
+        DOSegments
+        GlassSegments
+        SightLine
+        Exterior
+        Interior
+        OutsideEdgeInsidePoint
+        GlassBiteReference
+        DivisionReference
+        Based_From_Glass
+        knParallelToGlass
+        DaylightOpening
+        [DO]
+        Surround
+        TrueDLO
+        GlassSegmentDivisions
+        Continuous
+        Sash
+        DivisionIsDLO
+        GrilleInside
+        GrilleCenter
+        TrueDaylightOpening
+        FullSize
+        Based_From_DaylightOpening
+        Window
+        BarEnd
+        GLAPoint
+        DOPoint
+        GlassDOStart
+        GlassRBStart
+        GlassRBEnd
+        GlassDOEnd
+        DOSTARTX_DOSTARTY
+        StartOnDOSegments
+        StartOnOpening
+        END_OF_STRAIGHTLINE
+        OS_UNIT
+        CENTERLINE
+        OutsideOpening
+        Start_from_DLO_TopLeft_Corner
+        Casing_Width
+        End_of_Coping
     End Enum
     
     Public Enum DivisionType
         Equal_Daylights = 0
         Equal_CenterLines = 1
+        None
+        GrilleAppLightSpeed
+        NoBar
+        Equal
+        TwoIG
+        OneIG
+        Muntins
+        TrueDLO
+        VinylMuttin
+        Open
+        Point
+        Consolidate
+        InsideToInside
+        CenterToCenter
+        Center
+        Inside
+        Distance
+        Size
+        FractionalLites
+        SDL
+        Based_from_Centerline_of_Joinery
+        Based_From_DaylightOpening
+        GlassLtOpening
+        CLsubtract
+        CombinationbarsIL
+        eContinuous
+        eDaylightOpening
+        Spaced
+        CenterLine
+        DLO
+        Reference_Based_Division
+        BrabeRen_Based_Division
+        NoDivision
+        DaylightOpening
+        Layout
+        Flat
+        Equal_Divisions
+        Equal_Spaces
+        Fixed
+        Variable
+        Elliptical
     End Enum
     ''' <summary>
     ''' Class to store all the joinery settings of a pattern.
@@ -1034,7 +1203,7 @@ Public MustInherit Class BasePatternLibrary
         End If
         Return Rv
     End Function
-    Public Sub ValidateSpecifyOptions(ByVal SourceGlass As Glass)
+    Public Overridable Sub ValidateSpecifyOptions(ByVal SourceGlass As Glass)
         ValidateSpecifyOptions(SourceGlass, Nothing, Nothing)
     End Sub
 

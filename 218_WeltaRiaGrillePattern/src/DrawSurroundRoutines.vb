@@ -25,6 +25,22 @@ Public Class DrawSurroundRoutines
         LeftStepHead
         RightStepHead
         OctagonHead
+        Bottom
+        Top
+        Left
+        TopLeft
+        BottomLeft
+        Right
+        Vertical
+        Diagleft
+        Diagright
+        Horizontal
+        LHS
+        RHS
+        LeftHead
+        RightHead
+        LHRail
+        RHRail
     End Enum
 
 #End Region

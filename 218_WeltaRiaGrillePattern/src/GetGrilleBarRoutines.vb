@@ -411,7 +411,7 @@ Partial Public Class GetGrilleBarRoutines
     ''' Builds an arched bar around (CenterX, CenterY) with no touching bars. It follows the same
     ''' pass order as the straight bar: main glass, surround, internal spacer, exterior.
     ''' </summary>
-    Public Overloads Shared Function GetRadiusGrilleBar(ByVal CenterX As Single, ByVal CenterY As Single, _
+    Public Shared Function GetRadiusGrilleBar(ByVal CenterX As Single, ByVal CenterY As Single, _
         ByVal radius As Single, ByVal startAngle As Single, ByVal BarThickness As Single, _
         ByVal oGlass As Glass, _
         ByVal oSurroundGlass As Glass, ByVal oSpacerGlass As Glass, _
@@ -467,7 +467,7 @@ Partial Public Class GetGrilleBarRoutines
     ''' Arched bar where one end touches touchObject. startTouch picks which end, as for straight
     ''' bars.
     ''' </summary>
-    Public Overloads Shared Function GetRadiusGrilleBar(ByVal CenterX As Single, ByVal CenterY As Single, _
+    Public Shared Function GetRadiusGrilleBar(ByVal CenterX As Single, ByVal CenterY As Single, _
            ByVal radius As Single, ByVal startAngle As Single, ByVal BarThickness As Single, _
            ByVal startTouch As Boolean, ByVal touchObject As Object, _
            ByVal oGlass As Glass, _
@@ -558,7 +558,7 @@ Partial Public Class GetGrilleBarRoutines
     ''' Arched bar touching a bar at each end. Each pass trims against the matching segment list of
     ''' both touching bars.
     ''' </summary>
-    Public Overloads Shared Function GetRadiusGrilleBar(ByVal CenterX As Single, ByVal CenterY As Single, _
+    Public Shared Function GetRadiusGrilleBar(ByVal CenterX As Single, ByVal CenterY As Single, _
           ByVal radius As Single, ByVal startAngle As Single, ByVal BarThickness As Single, _
           ByVal startTouch As Object, ByVal endTouch As Object, _
           ByVal oGlass As Glass, ByVal oSurroundGlass As Glass, ByVal oSpacerGlass As Glass, _

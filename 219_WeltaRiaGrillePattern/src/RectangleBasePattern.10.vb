@@ -60,10 +60,10 @@ Partial Public MustInherit Class RectangleBasePattern
                                     oGlass.Questions("Custom Specify Direction").Visible = False
                                     ' The joinery fixes the direction, so the user is not
                                     ' asked and the answer is marked as a system default.
-                                    oGlass.Questions("Custom Specify Direction").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Custom Specify Direction").Answers("Left to Right, Bottom to Top"), WeltaRia.AnsweredBy.SystemDefault)
+                                    oGlass.Questions("Custom Specify Direction").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Custom Specify Direction").Answers("Left to Right, Bottom to Top"), AnsweredBy.SystemDefault)
                                 Case BasePatternLibrary.CustomSpecifyDirections.lefttoright_toptobottom
                                     oGlass.Questions("Custom Specify Direction").Visible = False
-                                    oGlass.Questions("Custom Specify Direction").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Custom Specify Direction").Answers("Left to Right, Top to Bottom"), WeltaRia.AnsweredBy.SystemDefault)
+                                    oGlass.Questions("Custom Specify Direction").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Custom Specify Direction").Answers("Left to Right, Top to Bottom"), AnsweredBy.SystemDefault)
                                 Case Else
                                     oGlass.Questions("Custom Specify Direction").Visible = True
                             End Select
@@ -75,12 +75,12 @@ Partial Public MustInherit Class RectangleBasePattern
                                 oGlass.Questions("Custom Specify Direction").Answers("Left to Right, Top to Bottom").Visible = True
                                 ' The answer is made visible just before it is set, because it
                                 ' may have been hidden by an earlier filter.
-                                oGlass.Questions("Custom Specify Direction").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Custom Specify Direction").Answers("Left to Right, Top to Bottom"), WeltaRia.AnsweredBy.SystemDefault)
+                                oGlass.Questions("Custom Specify Direction").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Custom Specify Direction").Answers("Left to Right, Top to Bottom"), AnsweredBy.SystemDefault)
                                 oGlass.Questions("Custom Specify Direction").Visible = False
                             Else
                                 ' Every other specify type, such as Hub(s) Width, is preset to
                                 ' Left to Right, Bottom to Top.
-                                oGlass.Questions("Custom Specify Direction").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Custom Specify Direction").Answers("Left to Right, Bottom to Top"), WeltaRia.AnsweredBy.SystemDefault)
+                                oGlass.Questions("Custom Specify Direction").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Custom Specify Direction").Answers("Left to Right, Bottom to Top"), AnsweredBy.SystemDefault)
                                 oGlass.Questions("Custom Specify Direction").Visible = False
                             End If
                     End Select

@@ -15,6 +15,8 @@ Partial Public MustInherit Class RectangleBasePattern
         FollowDivisionType = 0
         ThreeDivsionToCorners = 1
         DivisionFromCorners = 2
+        None
+        TwoCord
     End Enum
 
     Public Enum PatternTypes
@@ -23,6 +25,7 @@ Partial Public MustInherit Class RectangleBasePattern
         Cross = 2
         PrairieSDH = 3
         PerimeterSDH = 4
+        Style1
     End Enum
 
     ''' <summary>
@@ -51,6 +54,7 @@ Partial Public MustInherit Class RectangleBasePattern
         Horizontal = 1
         VerticalAndHorizontal = 2
         SelectperBar = 3
+        Between2Checkrail
     End Enum
 
     ''' <summary>
@@ -61,6 +65,15 @@ Partial Public MustInherit Class RectangleBasePattern
         Daylight_Opening
         Number_Of_Bars
         DiamondNumberOfTouches
+        Side
+        BarNumberAsNumberOfGrilleDivisions
+        SkewedMatch
+        Inner
+        Outer
+        Diamond
+        High
+        Wide
+        OutsideDimension
     End Enum
 
     Public Enum VerticalAlignmentOptions

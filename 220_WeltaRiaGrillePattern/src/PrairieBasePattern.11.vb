@@ -103,15 +103,15 @@ Partial Public MustInherit Class PrairieBasePattern
                         If (bringHorizontalBarsThroughQuestion.Visible = False Or _
                             bringHorizontalBarsThroughQuestion.Locked = True) And _
                            GreaterThan1 = True Then
-                            bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("Yes"), WeltaRia.AnsweredBy.Internal)
+                            bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("Yes"), AnsweredBy.Internal)
                             bringHorizontalBarsThroughQuestion.Answers.Item("Yes").Visible = True
                             bringHorizontalBarsThroughQuestion.Locked = False
                         ElseIf GreaterThan1 = False Then
-                            bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("No"), WeltaRia.AnsweredBy.Internal)
+                            bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("No"), AnsweredBy.Internal)
                             bringHorizontalBarsThroughQuestion.Answers.Item("Yes").Visible = False
                             bringHorizontalBarsThroughQuestion.Locked = True
                         ElseIf GreaterThan1 = True And bringHorizontalBarsThroughQuestion.Answers.Item("Yes").Visible = False Then
-                            bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("Yes"), WeltaRia.AnsweredBy.Internal)
+                            bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("Yes"), AnsweredBy.Internal)
                             bringHorizontalBarsThroughQuestion.Answers.Item("Yes").Visible = True
                             bringHorizontalBarsThroughQuestion.Locked = False
                         Else
@@ -121,12 +121,12 @@ Partial Public MustInherit Class PrairieBasePattern
                     Else
                         bringHorizontalBarsThroughQuestion.Visible = False
                         bringHorizontalBarsThroughQuestion.Locked = False
-                        bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("No"), WeltaRia.AnsweredBy.Internal)
+                        bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("No"), AnsweredBy.Internal)
                     End If
                 Else
                     ' This pane's answer is looked up by the BackendName of glass(0)'s current
                     ' answer. Both panes must therefore carry answers with the same backend names.
-                    bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item(glass.Item(0).Questions.Item("Bring Horizontal Bars Through").CurrentAnswer.BackendName), WeltaRia.AnsweredBy.Internal)
+                    bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item(glass.Item(0).Questions.Item("Bring Horizontal Bars Through").CurrentAnswer.BackendName), AnsweredBy.Internal)
                     bringHorizontalBarsThroughQuestion.Visible = False
                     bringHorizontalBarsThroughQuestion.Locked = False
                 End If
@@ -193,7 +193,7 @@ Partial Public MustInherit Class PrairieBasePattern
                                 If centerH > 0 And positiveH = 0 And negativeH = 0 Then
                                     tempAns = CType(prairieQuestion.Answers.Item("Centered"), ParadigmPlus.Answer)
                                 End If
-                                If Not IsNothing(tempAns) Then prairieQuestion.SetCurrentAnswerAndAnsweredBy(tempAns, WeltaRia.AnsweredBy.Internal)
+                                If Not IsNothing(tempAns) Then prairieQuestion.SetCurrentAnswerAndAnsweredBy(tempAns, AnsweredBy.Internal)
                             End If
                     End Select
                 Else
@@ -218,7 +218,7 @@ Partial Public MustInherit Class PrairieBasePattern
                         If tempAns.Visible Then
                             If bringHorizontalBarsThroughQuestion.CurrentStringValue = "Yes" Then
                                 horizontalBarDOQuestion.Locked = True
-                                horizontalBarDOQuestion.SetCurrentAnswerAndAnsweredBy(tempAns, WeltaRia.AnsweredBy.Internal)
+                                horizontalBarDOQuestion.SetCurrentAnswerAndAnsweredBy(tempAns, AnsweredBy.Internal)
                             End If
                         End If
                     End If
@@ -275,15 +275,15 @@ Partial Public MustInherit Class PrairieBasePattern
                     If PreviousPointsArraySize > 0 Then
                         ' When a hidden question becomes visible, it starts on "Yes".
                         If bringHorizontalBarsThroughQuestion.Visible = False Then
-                            bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(CType(bringHorizontalBarsThroughQuestion.Answers.Item("Yes"), ParadigmPlus.Answer), WeltaRia.AnsweredBy.Internal)
+                            bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(CType(bringHorizontalBarsThroughQuestion.Answers.Item("Yes"), ParadigmPlus.Answer), AnsweredBy.Internal)
                         End If
                         bringHorizontalBarsThroughQuestion.Visible = True
                     Else
                         bringHorizontalBarsThroughQuestion.Visible = False
-                        bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("No"), WeltaRia.AnsweredBy.Internal)
+                        bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("No"), AnsweredBy.Internal)
                     End If
                 Else
-                    bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item(glass.Item(0).Questions.Item("Bring Vertical Bars Through").CurrentAnswer.BackendName), WeltaRia.AnsweredBy.Internal)
+                    bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item(glass.Item(0).Questions.Item("Bring Vertical Bars Through").CurrentAnswer.BackendName), AnsweredBy.Internal)
                     bringHorizontalBarsThroughQuestion.Visible = False
                 End If
                 ' This runs even when the question was hidden above. If "Yes" had been hidden and
@@ -291,7 +291,7 @@ Partial Public MustInherit Class PrairieBasePattern
                 If GreaterThan1 = True Then
                     If Not bringHorizontalBarsThroughQuestion.Answers.Item("Yes").Visible And _
                        bringHorizontalBarsThroughQuestion.CurrentStringValue = "No" Then
-                        bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("Yes"), WeltaRia.AnsweredBy.Internal)
+                        bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("Yes"), AnsweredBy.Internal)
                     End If
                     bringHorizontalBarsThroughQuestion.Answers.Item("Yes").Visible = True
                 Else
@@ -347,7 +347,7 @@ Partial Public MustInherit Class PrairieBasePattern
                                 If centerV > 0 And positiveV = 0 And negativeV = 0 Then
                                     tempAns = CType(prairieQuestion.Answers.Item("Centered"), ParadigmPlus.Answer)
                                 End If
-                                If Not IsNothing(tempAns) Then prairieQuestion.SetCurrentAnswerAndAnsweredBy(tempAns, WeltaRia.AnsweredBy.Internal)
+                                If Not IsNothing(tempAns) Then prairieQuestion.SetCurrentAnswerAndAnsweredBy(tempAns, AnsweredBy.Internal)
                             End If
                     End Select
                 Else
@@ -404,7 +404,7 @@ Partial Public MustInherit Class PrairieBasePattern
                                 If tempAns.Visible Then
                                     If bringHorizontalBarsThroughQuestion.CurrentStringValue = "Yes" Then
                                         horizontalBarDOQuestion.Locked = True
-                                        horizontalBarDOQuestion.SetCurrentAnswerAndAnsweredBy(tempAns, WeltaRia.AnsweredBy.Internal)
+                                        horizontalBarDOQuestion.SetCurrentAnswerAndAnsweredBy(tempAns, AnsweredBy.Internal)
                                     End If
                                 End If
                             End If
@@ -433,7 +433,7 @@ Partial Public MustInherit Class PrairieBasePattern
                     If HiddenAnswerSelected Then
                         For Each Ans In bringHorizontalBarsThroughQuestion.Answers
                             If Ans.Visible Then
-                                bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(Ans, WeltaRia.AnsweredBy.Internal)
+                                bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(Ans, AnsweredBy.Internal)
                                 Exit For
                             End If
                         Next
@@ -450,13 +450,13 @@ Partial Public MustInherit Class PrairieBasePattern
             bringHorizontalBarsThroughQuestion = CType(SourceGlass.Questions.Item("Bring Horizontal Bars Through"), ParadigmPlus.Question)
             If Not bringHorizontalBarsThroughQuestion Is Nothing Then
                 bringHorizontalBarsThroughQuestion.Visible = False
-                bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("No"), WeltaRia.AnsweredBy.Internal)
+                bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("No"), AnsweredBy.Internal)
             End If
             ' The vertical question is reset only when the horizontal one exists.
             If Not bringHorizontalBarsThroughQuestion Is Nothing Then
                 bringHorizontalBarsThroughQuestion = CType(SourceGlass.Questions.Item("Bring Vertical Bars Through"), ParadigmPlus.Question)
                 bringHorizontalBarsThroughQuestion.Visible = False
-                bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("No"), WeltaRia.AnsweredBy.Internal)
+                bringHorizontalBarsThroughQuestion.SetCurrentAnswerAndAnsweredBy(bringHorizontalBarsThroughQuestion.Answers.Item("No"), AnsweredBy.Internal)
             End If
         End If
 

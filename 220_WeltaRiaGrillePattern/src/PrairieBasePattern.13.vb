@@ -175,6 +175,9 @@ Partial Public MustInherit Class PrairieBasePattern
         Based_From_DaylightOpening = 0
         Based_From_Glass = 1
         Based_From_OS_Frame = 3
+        NotApplicable
+        BottomOfDO
+        BottomOfUnit
     End Enum
 
     Public Enum FrankDivisionEndPoint
@@ -191,6 +194,7 @@ Partial Public MustInherit Class PrairieBasePattern
         MustMatch = 0
         CanDiffer = 5
         MustMatchAnyGDT = 10
+        ExtrudedStiles
     End Enum
     Public Enum CenterValidTypes
         Only_When_Both_are_Not = 0

@@ -89,6 +89,11 @@ Partial Public MustInherit Class PrairieBasePattern
         DblPrairie = 5
         Ladder = 10
         Frank = 15
+        NarrowEdgeLadder
+        AllPrairies_with_VariAll_Style_With_No_Intermediate_Spokes_Option
+        PerkinsDividedLight_SimulatedDivided_TriangleWithAllStyles
+        EdgeMitred
+        BarsAtPanelJoints
     End Enum
 
     ''' <summary>
@@ -110,11 +115,14 @@ Partial Public MustInherit Class PrairieBasePattern
         NA
         Draw1Spoke
         AllowSpokeSelection
+        Full
+        SpokesorBlanket
     End Enum
     Public Enum StandardOptions
         Prairie
         Perimeter
         PerimeterAroundUnits = 5
+        Wood
     End Enum
     ''' <summary>
     ''' Values 2 and 4 are unused, so conversions from Integer must use these numbers rather
@@ -160,6 +168,8 @@ Partial Public MustInherit Class PrairieBasePattern
         BetweenPrairieBars = 15
         ' reference start point is attached geometry lines relative to prairie bars in the pattern
         ' multi region pattern whereby one portion of the pattern contains prairie bars NOT attached to a frame
+        Full
+        All
     End Enum
 
     ''' <summary>
@@ -174,6 +184,8 @@ Partial Public MustInherit Class PrairieBasePattern
         HorizontalComponentsOnly = 25
         SillAndSides = 30
         None = 100
+        Both
+        All
     End Enum
 
     ''' <summary>
@@ -185,6 +197,14 @@ Partial Public MustInherit Class PrairieBasePattern
         FullSupports = 10
         OptionalSupports = 15
         MidBarSupport = 20
+        Full
+        All
+        Bottom
+        Middle
+        Top
+        Ladder
+        Quarter
+        Ladder_and_Quarter
     End Enum
 
 #End Region

@@ -60,6 +60,7 @@ Partial Public MustInherit Class LadderBasePattern
     Public Enum CheckRailSetups
         Horizontal 'all bars same stock sizing
         SelectperBar
+        Craftsman
     End Enum
 
     Public Enum RoundTypes 'FL33702/FL33992 08/27/2014 Not stored in Standards

@@ -97,39 +97,39 @@ Partial Public MustInherit Class LadderBasePattern
             ' Lower settings.
             If InStr(oQtype.CurrentStringValue, "Perim", CompareMethod.Text) > 0 Then
               If InStr(oQtype.DisplayName, "Lower", CompareMethod.Text) > 0 Then
-                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers("Left & Right"), WeltaRia.AnsweredBy.EnumValue)
+                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers("Left & Right"), AnsweredBy.EnumValue)
 
-                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers("Bottom Only"), WeltaRia.AnsweredBy.EnumValue)
+                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers("Bottom Only"), AnsweredBy.EnumValue)
               ElseIf InStr(oQtype.DisplayName, "Upper", CompareMethod.Text) > 0 Then
-                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers("Left & Right"), WeltaRia.AnsweredBy.EnumValue)
-                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers("Top Only"), WeltaRia.AnsweredBy.EnumValue)
+                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers("Left & Right"), AnsweredBy.EnumValue)
+                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers("Top Only"), AnsweredBy.EnumValue)
               ElseIf InStr(oQtype.DisplayName, "Left", CompareMethod.Text) > 0 Then
-                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers("Left Only"), WeltaRia.AnsweredBy.EnumValue)
-                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers("Top & Bottom"), WeltaRia.AnsweredBy.EnumValue)
+                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers("Left Only"), AnsweredBy.EnumValue)
+                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers("Top & Bottom"), AnsweredBy.EnumValue)
               ElseIf InStr(oQtype.DisplayName, "Right", CompareMethod.Text) > 0 Then
-                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers("Right Only"), WeltaRia.AnsweredBy.EnumValue)
-                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers("Top & Bottom"), WeltaRia.AnsweredBy.EnumValue)
+                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers("Right Only"), AnsweredBy.EnumValue)
+                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers("Top & Bottom"), AnsweredBy.EnumValue)
               ElseIf InStr(oQtype.DisplayName, "Center", CompareMethod.Text) > 0 Then ' Centered on both dimensions
-                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers("None"), WeltaRia.AnsweredBy.EnumValue)
-                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers("Top & Bottom"), WeltaRia.AnsweredBy.EnumValue)
+                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers("None"), AnsweredBy.EnumValue)
+                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers("Top & Bottom"), AnsweredBy.EnumValue)
               Else
                 ' A perimeter division with no recognised position falls back to bars on all
                 ' four sides.
-                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers("Left & Right"), WeltaRia.AnsweredBy.EnumValue)
-                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers("Top & Bottom"), WeltaRia.AnsweredBy.EnumValue)
+                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers("Left & Right"), AnsweredBy.EnumValue)
+                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers("Top & Bottom"), AnsweredBy.EnumValue)
               End If
             Else
               ' If the standard bar string is not among this question's answers, it falls back
               ' to Top & Bottom, and for vertical bars to Left & Right.
               If (SourceGlass.Questions("Horizontal Bars").Answers(stdPatternProp.strHorizontalBars) Is Nothing) Then
-                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers("Top & Bottom"), WeltaRia.AnsweredBy.EnumValue)
+                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers("Top & Bottom"), AnsweredBy.EnumValue)
               Else
-                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers(stdPatternProp.strHorizontalBars), WeltaRia.AnsweredBy.EnumValue)
+                SourceGlass.Questions("Horizontal Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Horizontal Bars").Answers(stdPatternProp.strHorizontalBars), AnsweredBy.EnumValue)
               End If
               If (SourceGlass.Questions("Vertical Bars").Answers(stdPatternProp.strVerticalBars) Is Nothing) Then
-                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers("Left & Right"), WeltaRia.AnsweredBy.EnumValue)
+                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers("Left & Right"), AnsweredBy.EnumValue)
               Else
-                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers(stdPatternProp.strVerticalBars), WeltaRia.AnsweredBy.EnumValue)
+                SourceGlass.Questions("Vertical Bars").SetCurrentAnswerAndAnsweredBy(SourceGlass.Questions("Vertical Bars").Answers(stdPatternProp.strVerticalBars), AnsweredBy.EnumValue)
               End If
             End If
           End If
@@ -139,7 +139,7 @@ Partial Public MustInherit Class LadderBasePattern
           ' matches, the current answer stays as it was.
           For Each oAnswer In SourceGlass.Questions("Ladder Count").Answers
             If oAnswer.FloatValue = stdPatternProp.LadderCount.LadderCount Then
-              SourceGlass.Questions("Ladder Count").SetCurrentAnswerAndAnsweredBy(oAnswer, WeltaRia.AnsweredBy.EnumValue)
+              SourceGlass.Questions("Ladder Count").SetCurrentAnswerAndAnsweredBy(oAnswer, AnsweredBy.EnumValue)
               Exit For
             End If
           Next
@@ -155,7 +155,7 @@ Partial Public MustInherit Class LadderBasePattern
             If enumSides = 3 Then oQtype = SourceGlass.Questions("Ladder Count Left") : iCurrent = stdPatternProp.LadderCount.LeftSide
             For Each oAnswer In oQtype.Answers
               If oAnswer.FloatValue = iCurrent Then
-                oQtype.SetCurrentAnswerAndAnsweredBy(oAnswer, WeltaRia.AnsweredBy.EnumValue)
+                oQtype.SetCurrentAnswerAndAnsweredBy(oAnswer, AnsweredBy.EnumValue)
                 Exit For
               End If
             Next
@@ -165,22 +165,22 @@ Partial Public MustInherit Class LadderBasePattern
           ' The answer is looked up by the text of the number, so a standard of 3 selects the
           ' answer keyed "3".
           oAnswer = oQtype.Answers.Item(CStr(stdPatternProp.NumberWide))
-          oQtype.SetCurrentAnswerAndAnsweredBy(oAnswer, WeltaRia.AnsweredBy.EnumValue)
+          oQtype.SetCurrentAnswerAndAnsweredBy(oAnswer, AnsweredBy.EnumValue)
 
           oQtype = SourceGlass.Questions("Number High")
           oAnswer = oQtype.Answers.Item(CStr(stdPatternProp.NumberHigh))
-          oQtype.SetCurrentAnswerAndAnsweredBy(oAnswer, WeltaRia.AnsweredBy.EnumValue)
+          oQtype.SetCurrentAnswerAndAnsweredBy(oAnswer, AnsweredBy.EnumValue)
 
           ' And binds tighter than Or, so BottomOnly always gets the standard bar spacing, while
           ' TopOnly and NewEngland get it only when the division type is Prairie.
           If (JoineryI.LadderType = LadderType.TopOnly Or JoineryI.LadderType = LadderType.BottomOnly Or JoineryI.LadderType = LadderType.NewEngland) And JoineryI.IsDivisionTypePrairie Or JoineryI.LadderType = LadderType.BottomOnly Then
-            SourceGlass.Questions("Grille Bar Spacing").SetCurrentFloatValueAndAnsweredBy(stdPatternProp.Prairie_Craftsman_Size, WeltaRia.AnsweredBy.EnumValue)
+            SourceGlass.Questions("Grille Bar Spacing").SetCurrentFloatValueAndAnsweredBy(stdPatternProp.Prairie_Craftsman_Size, AnsweredBy.EnumValue)
           End If
           If JoineryI.IsDivisionTypePrairie Then
             ' Checkrail spacing applies only to upper and lower sash Prairie layouts.
             Select Case JoineryI.LadderType
               Case LadderType.UpperSashPrairie, LadderType.LowerSashPrairie
-                SourceGlass.Questions("Checkrail Spacing").SetCurrentFloatValueAndAnsweredBy(stdPatternProp.StandardCheckrailSpace, WeltaRia.AnsweredBy.EnumValue)
+                SourceGlass.Questions("Checkrail Spacing").SetCurrentFloatValueAndAnsweredBy(stdPatternProp.StandardCheckrailSpace, AnsweredBy.EnumValue)
             End Select
           End If
         End If
@@ -192,7 +192,7 @@ Partial Public MustInherit Class LadderBasePattern
   ''' Sets pattern level numeric value based on JoineryInfoClass values.  Will skip any properties that 
   ''' are a value less than 0.
   ''' </summary>
-  Public Overrides Sub AfterGetStandardPatternProperties(ByVal SourceGlass As WeltaRia.Glass, ByRef oStandardProperties As ZALDETIA.GrilleLibrary.GrillePatternLibrary.BasePatternLibrary.StandardsProperties)
+  Public Overrides Sub AfterGetStandardPatternProperties(ByVal SourceGlass As WeltaRia.Glass, ByRef oStandardProperties As BasePatternLibrary.StandardsProperties)
 
     MyBase.AfterGetStandardPatternProperties(SourceGlass, oStandardProperties)
     Dim JoineryI As JoineryInfoLadder = GetJoineryTypeForPatternLadder(SourceGlass)
@@ -213,7 +213,7 @@ Partial Public MustInherit Class LadderBasePattern
     End If
   End Sub
 
-  Public Overrides Function PopulateStandardPropertiesFromQA(ByVal SourceGlass As WeltaRia.Glass, ByVal oGlassSubunit As WeltaRia.AWindow, ByVal oStandardProperties As GrillePatternLibrary.BasePatternLibrary.StandardsProperties) As Boolean
+  Public Overrides Function PopulateStandardPropertiesFromQA(ByVal SourceGlass As WeltaRia.Glass, ByVal oGlassSubunit As WeltaRia.AWindow, ByVal oStandardProperties As BasePatternLibrary.StandardsProperties) As Boolean
     Dim bReturn As Boolean = False
     bReturn = MyBase.PopulateStandardPropertiesFromQA(SourceGlass, oGlassSubunit, oStandardProperties)
     Dim oQuestion As Question = Nothing

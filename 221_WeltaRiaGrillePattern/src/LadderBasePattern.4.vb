@@ -11,7 +11,7 @@ Partial Public MustInherit Class LadderBasePattern
     ''' they override this.
     ''' </summary>
     Public Overrides Function GetStandardsPropertiesClassForPattern(ByVal SourceGlass As WeltaRia.Glass) As _
-        WeltaRia.BasePatternLibrary.StandardsProperties
+        BasePatternLibrary.StandardsProperties
         ' Each call builds a new instance bound to SourceGlass.
         Return New StandardsPropertiesLadder(SourceGlass)
     End Function

@@ -106,9 +106,9 @@ Partial Public MustInherit Class LadderBasePattern
                     ' when that size is not positive.
                     If puq.CurrentFloatValue < joineryT.MinPrairieCraftsmanSize Then
                         If joineryT.Prairie_Craftsman_Size > CSng(0) Then
-                            puq.SetCurrentFloatValueAndAnsweredBy(joineryT.Prairie_Craftsman_Size, WeltaRia.AnsweredBy.USER)
+                            puq.SetCurrentFloatValueAndAnsweredBy(joineryT.Prairie_Craftsman_Size, AnsweredBy.USER)
                         Else
-                            puq.SetCurrentFloatValueAndAnsweredBy(CSng(4), WeltaRia.AnsweredBy.USER)
+                            puq.SetCurrentFloatValueAndAnsweredBy(CSng(4), AnsweredBy.USER)
                         End If
                     End If
                 End If
@@ -119,9 +119,9 @@ Partial Public MustInherit Class LadderBasePattern
                     ' when that size is not positive.
                     If puq.CurrentFloatValue < CSng(0) Then
                         If joineryT.Prairie_Craftsman_Size > CSng(0) Then
-                            puq.SetCurrentFloatValueAndAnsweredBy(joineryT.Prairie_Craftsman_Size / 2, WeltaRia.AnsweredBy.USER)
+                            puq.SetCurrentFloatValueAndAnsweredBy(joineryT.Prairie_Craftsman_Size / 2, AnsweredBy.USER)
                         Else
-                            puq.SetCurrentFloatValueAndAnsweredBy(CSng(2), WeltaRia.AnsweredBy.USER)
+                            puq.SetCurrentFloatValueAndAnsweredBy(CSng(2), AnsweredBy.USER)
                         End If
                     End If
                 End If
@@ -365,8 +365,8 @@ Partial Public MustInherit Class LadderBasePattern
                 ' wide. That count must exist as an answer.
                 iNumWideCalc = oLadderSegs.LeftSide + oLadderSegs.RightSide + 1
                 iHighCalc = oLadderSegs.Head + oLadderSegs.Sill + 1
-                oGlass.Questions("Number Wide").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Number Wide").Answers(CStr(iNumWideCalc)), WeltaRia.AnsweredBy.USER) 'ia GP-400
-                oGlass.Questions("Number High").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Number High").Answers(CStr(iHighCalc)), WeltaRia.AnsweredBy.USER) 'ia GP-400
+                oGlass.Questions("Number Wide").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Number Wide").Answers(CStr(iNumWideCalc)), AnsweredBy.USER) 'ia GP-400
+                oGlass.Questions("Number High").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Number High").Answers(CStr(iHighCalc)), AnsweredBy.USER) 'ia GP-400
             Else
                 iNumWideCalc = CInt(oGlass.Questions("Number Wide").CurrentFloatValue)
                 iHighCalc = CInt(oGlass.Questions("Number High").CurrentFloatValue)
@@ -1518,7 +1518,7 @@ Partial Public MustInherit Class LadderBasePattern
 
         ' The answer key is the Boolean as text, "True" or "False", so both answers must exist
         ' on the question.
-        oGlass.Questions("Equal Spacing").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Equal Spacing").Answers(CStr(equalSpaces)), WeltaRia.AnsweredBy.USER)
+        oGlass.Questions("Equal Spacing").SetCurrentAnswerAndAnsweredBy(oGlass.Questions("Equal Spacing").Answers(CStr(equalSpaces)), AnsweredBy.USER)
 
         CalcNumLites(oGlass)
 

@@ -411,6 +411,15 @@ Partial Public MustInherit Class SunburstBasePattern
         SolidHub
         SplitHubWithSolidHub
         SmallOpenHub
+        Solid
+        Open
+        ClosedHub
+        Split
+        Closed
+        SolidWSplit
+        SmallOpen
+        SolidSplitHub
+        NoHub
     End Enum
 #End Region
 
@@ -428,6 +437,15 @@ Partial Public MustInherit Class SunburstBasePattern
         Specified = 10
         EqualArchOnArc = 15
         EqualArchArcOnly = 20
+        VertHorz_Ellipse
+        VertHorz_45
+        Fixed
+        Random
+        SPOKE_ANGLE
+        SPRING_SPLIT
+        StaticArray
+        AlwaysStatic
+        STATIC_SPLIT
     End Enum
 #End Region
 
@@ -438,6 +456,11 @@ Partial Public MustInherit Class SunburstBasePattern
         Arrayed_To_Center = 3
         Arrayed_From_Sill = 10
         Arrayed_From_Inside_Hub = 11
+        NONE
+        Notch
+        JOIN_TO_GRILLE
+        Custom_45_APO
+        JOIN_TO_RADIUS
     End Enum
 #End Region
 
@@ -466,6 +489,8 @@ Partial Public MustInherit Class SunburstBasePattern
         TwoCutCentered = 7
         OneCutSide = 10
         OneCutSill = 15
+        LowerRectangleCentered
+        LowerRectangleLappedToSpoke
     End Enum
     Public Structure ScallopPoint
         Public Barangle As Single
@@ -480,6 +505,7 @@ Partial Public MustInherit Class SunburstBasePattern
         Scallops = 1
         Prairie = 5
         Ladder = 6
+        OSOFromLowerRectangleSelectionIsNo
     End Enum
     Public Structure PrairieSetup
         Public PrairieSize As Single
@@ -497,6 +523,9 @@ Partial Public MustInherit Class SunburstBasePattern
     Public Enum ClosedHubTypes As Integer
         ClosedHub = 0
         Connector = 1
+        OpenHubCutBackTwoSpokes
+        Elliptical
+        _62_5
     End Enum
     Public Enum SolidHubTypes As Integer
         TrueRadius = 0
@@ -514,6 +543,8 @@ Partial Public MustInherit Class SunburstBasePattern
         Standard = 1
         Parallel_To_Head = 2
         EqualDivision = 3
+        Width
+        Height
     End Enum
 
 #Region " Enum RadiusBarAlignment - PAT_RadiusBarAlignmentScenerios "
@@ -534,6 +565,7 @@ Partial Public MustInherit Class SunburstBasePattern
         NotSet = 0
         Ellipse = 5
         Normal = 10
+        RadialHorizontal
     End Enum
 
 #End Region
@@ -544,6 +576,7 @@ Partial Public MustInherit Class SunburstBasePattern
         Standard = 1
         RotatedPlyCurve = 2
         Proportion_from_Frame = 3
+        OSDisplayName
     End Enum
     Public Enum staticOvalOrientation As Integer
         HeightGreaterThanWidth = 0

@@ -9,7 +9,7 @@ Imports WeltaRia.GrillePattern.SharedConstants
 Imports WeltaRia.GrillePattern.GetGrilleBarRoutines
 
 Partial Public MustInherit Class SunburstBasePattern
-    Inherits WeltaRia.PatternLibrary
+    Inherits PatternLibrary
 
 #Region "Apply Grille to Shape"
 

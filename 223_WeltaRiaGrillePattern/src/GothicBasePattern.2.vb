@@ -289,7 +289,7 @@ Partial Public MustInherit Class GothicBasePattern
         ' The string is written only when both counts exceed 1, otherwise the base class value
         ' stays. Example: 3 wide and 2 high give "6L:".
         If SourceGlass.Questions("Number Wide").CurrentFloatValue > 1 And SourceGlass.Questions("Number High").CurrentFloatValue > 1 Then
-            SourceGlass.Questions("Grille Config String").SetCurrentStringValueAndAnsweredBy(SourceGlass.Questions("Number Wide").CurrentFloatValue * SourceGlass.Questions("Number High").CurrentFloatValue & "L:", WeltaRia.AnsweredBy.Auto)
+            SourceGlass.Questions("Grille Config String").SetCurrentStringValueAndAnsweredBy(SourceGlass.Questions("Number Wide").CurrentFloatValue * SourceGlass.Questions("Number High").CurrentFloatValue & "L:", AnsweredBy.Auto)
         End If
     End Sub
 

@@ -5,11 +5,8 @@ using Microsoft.VisualBasic;
 using System.Diagnostics;
 using System.Collections;
 using System.Drawing;
-using WindowClassLibrary;
-using RenderControl;
 using Microsoft.Win32;
 using TormeVex;
-using ClassLibrary = WindowClassLibrary;
 
 namespace WeltaRia.GrillePattern
 {

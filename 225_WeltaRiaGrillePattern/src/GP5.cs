@@ -1,15 +1,7 @@
 using System;
 using Microsoft.VisualBasic;
 using ZALDETIA;
-using ZALDETIA.Data;
-using ZALDETIA.Data.Tasks;
-using ZALDETIA.Data.Configuration;
-using ZALDETIA.WindowBuilder;
-using ZALDETIA.WindowCalc;
-using ZALDETIA.BackendDataTasks;
 using TormeVex;
-using ZALDETIA.ClassLibrary;
-using ZALDETIA.UserInterfaceLibrary;
 
 namespace WeltaRia.GrillePattern
 {

@@ -1,11 +1,7 @@
 using System;
 using System.Collections;
 
-using ZALDETIA.GlassPlugin;
-using ZALDETIA.DrawingPrimitives;
-using ZALDETIA.Services;
 using WeltaRia.GrillePattern;
-using ZALDETIA.WindowClassLibrary;
 
 using static WeltaRia.GrillePattern.GP12;
 

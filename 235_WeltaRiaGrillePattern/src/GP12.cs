@@ -1,8 +1,5 @@
 using System;
 using System.Resources;
-using System.Web.UI;
-using System.Web.UI.WebControls;
-using System.Web.UI.HtmlControls;
 using WeltaRia.GrillePattern;
 using TormeVex;
 using Microsoft.VisualBasic;

@@ -8,7 +8,7 @@ using System;
 namespace WeltaRia
 {
     /// <summary>A grille pattern and its questions, which each pane answers on its own copy.</summary>
-    public abstract class AGrillePattern : AVSAObject, TormeVex.ProductGroups.ProductGroupInterface
+    public abstract partial class AGrillePattern : AVSAObject, TormeVex.ProductGroups.ProductGroupInterface
     {
         public Guid ID { get; set; } = Guid.NewGuid();
         public int GPI { get; set; }

@@ -75,6 +75,7 @@ namespace WeltaRia
         VariableUnlocked,
         Web,
         Winset,
-        WinSplit
+        WinSplit,
+        Hard,
     }
 }

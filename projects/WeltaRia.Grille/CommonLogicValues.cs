@@ -25,6 +25,9 @@ namespace WeltaRia
         Unknown,
         User,
         Visibility_Executed,
-        Visible
+        Visible,
+        Yes,
+        SkipValidationContinueLogic,
+        Unlocked,
     }
 }

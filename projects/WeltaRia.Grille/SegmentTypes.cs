@@ -19,6 +19,17 @@ namespace WeltaRia
         RadSeg,
         Segment_Radius,
         stLine,
-        stRadius
+        stRadius,
+        SegmentRadius,
+        wpSegRadius,
+        ArcSegmentType,
+        Circular,
+        kLineSegmentType,
+        kRadiusSegmentType,
+        knArcSegment,
+        knLineSegment,
+        lsoArcSegment,
+        Frame,
+        eRake,
     }
 }

@@ -9,6 +9,16 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         None,
         OnOne,
         OnTwo,
-        OnBoth
+        OnBoth,
+        // The grille patterns' names for the same results.
+        Neither = None,
+        First = OnOne,
+        Second = OnTwo,
+        Both = OnBoth,
+        IntersectPoint1 = OnOne,
+        IntersectPoint2 = OnTwo,
+        Point1 = OnOne,
+        Point2 = OnTwo,
+        Point1AndPoint2 = OnBoth,
     }
 }
