@@ -104,11 +104,11 @@ Public Class GP20
                     Continue For
                 End If
                 Select Case oQuestion.QuestionType
-                    Case clsGrillePattern.QuestionTypes.YesNo, clsGrillePattern.QuestionTypes.MultipleChoice
+                    Case QuestionTypes.YesNo, QuestionTypes.MultipleChoice
                         oQuestion.CurrentAnswer = oQuestion.Answers(changedquestion.CurrentAnswerBackendName)
-                    Case clsGrillePattern.QuestionTypes.Integer
+                    Case QuestionTypes.Integer
                         oQuestion.CurrentFloatValue = changedquestion.CurrentFloatValue
-                    Case clsGrillePattern.QuestionTypes.FreeFormString
+                    Case QuestionTypes.FreeFormString
                         oQuestion.CurrentStringValue = changedquestion.CurrentStringValue
                 End Select
             Next

@@ -478,11 +478,11 @@ namespace WeltaRia.GrillePattern
             {
                 // Bars across = daylight width over a fixed 10-unit spacing, rounded to nearest.
                 // Example: DOWidth 34 gives 3.4, so 3 bars; DOWidth 35 gives 4 by RoundNearest.
-                StdNumWide[0] = (int)Math.Round(GeneralMath.Round(oGlass.DOWidth / StandardWidth, 0, GeneralMath.RoundDirection.RoundNearest));
+                StdNumWide[0] = (int)Math.Round(GeneralMath.Round(oGlass.DOWidth / StandardWidth, 0, GeneralMath.RoundDirection.roundNearest));
                 // Bars up use only half the daylight height, so fewer bars go up than across for
                 // the same size. Example: DOHeight 50 gives 25 / 10 = 2.5, then RoundNearest to a
                 // whole count.
-                StdNumHigh[0] = (int)Math.Round(GeneralMath.Round((oGlass.DOHeight / 2) / StandardWidth, 0, GeneralMath.RoundDirection.RoundNearest));
+                StdNumHigh[0] = (int)Math.Round(GeneralMath.Round((oGlass.DOHeight / 2) / StandardWidth, 0, GeneralMath.RoundDirection.roundNearest));
                 retval = true;
             }
             return retval;

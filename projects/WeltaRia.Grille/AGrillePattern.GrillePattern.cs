@@ -2,10 +2,9 @@ namespace WeltaRia
 {
     public abstract partial class AGrillePattern
     {
-        /// <summary>The window, grille app and grille engine the pattern is laid out for.</summary>
+        /// <summary>The window and grille app the pattern is laid out for.</summary>
         public AWindow window { get; set; }
         public AGrilleApp Grilleapp { get; set; }
-        public WeltaRia.Grille.AGrilleEngine grilleEngine { get; set; }
 
         /// <summary>Answers a changed question of the pattern; a PK grille pattern lays its bars out again.</summary>
         public virtual void QuestionChangeLogic(Question ChangedQuestion, Question OriginalQuestion)

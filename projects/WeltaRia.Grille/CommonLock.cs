@@ -76,6 +76,6 @@ namespace WeltaRia
         Web,
         Winset,
         WinSplit,
-        Hard,
+        Local,
     }
 }

@@ -25,9 +25,6 @@ namespace WeltaRia
         Unknown,
         User,
         Visibility_Executed,
-        Visible,
-        Yes,
-        SkipValidationContinueLogic,
-        Unlocked,
+        Visible
     }
 }

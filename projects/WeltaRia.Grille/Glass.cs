@@ -6,7 +6,7 @@ namespace WeltaRia
     /// A pane of a window: its own grille pattern questions, its outline (GlassSegments) and its
     /// daylight opening (DOSegments), their bounds, and the primes drawn for it.
     /// </summary>
-    public partial class Glass
+    public class Glass
     {
         public PrimeContainer oPC = new PrimeContainer();
 

@@ -19,17 +19,6 @@ namespace WeltaRia
         RadSeg,
         Segment_Radius,
         stLine,
-        stRadius,
-        SegmentRadius,
-        wpSegRadius,
-        ArcSegmentType,
-        Circular,
-        kLineSegmentType,
-        kRadiusSegmentType,
-        knArcSegment,
-        knLineSegment,
-        lsoArcSegment,
-        Frame,
-        eRake,
+        stRadius
     }
 }

@@ -145,7 +145,6 @@ namespace WeltaRia
         eWDATranslations,
         CustomDescriptionAttributes,
         StandardPKLibraryMessages,
-        UserSpecifiedLabels,
-        DisplayMessages,
+        UserSpecifiedLabels
     }
 }

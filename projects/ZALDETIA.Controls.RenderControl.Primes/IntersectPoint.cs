@@ -9,16 +9,6 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         None,
         OnOne,
         OnTwo,
-        OnBoth,
-        // The grille patterns' names for the same results.
-        Neither = None,
-        First = OnOne,
-        Second = OnTwo,
-        Both = OnBoth,
-        IntersectPoint1 = OnOne,
-        IntersectPoint2 = OnTwo,
-        Point1 = OnOne,
-        Point2 = OnTwo,
-        Point1AndPoint2 = OnBoth,
+        OnBoth
     }
 }
