@@ -133,6 +133,8 @@ namespace WeltaRia
         TYPE_NUMERIC,
         Value,
         ValueQuestion,
-        Yes_No
+        Yes_No,
+        Integer,
+        FreeFormString,
     }
 }
