@@ -29,6 +29,18 @@ namespace WeltaRia
             return RunPKLibraryClassFunction(libraryID, ClassName, FunctionName, Parameters);
         }
 
+        /// <summary>Runs PK library 215's dimension logic before a unit's dimension changes (as a library class calls it by its IDs).</summary>
+        public virtual void BeforeWindowDimensionChangeLogic(Dimension NewDimension, Dimension OldDimension, AWindow SourceWindow)
+        {
+            RunPKLibraryClassFunction(215, "WindowDimensionLogic", "BeforeWindowDimensionChangeLogic", NewDimension, OldDimension, SourceWindow);
+        }
+
+        /// <summary>The special order hardware rows of a part family for a part lookup (PK library 200's CSSharedFunctions).</summary>
+        public virtual System.Data.DataTable BOM_GetSpecialOrderHardware(string FamilyID, string PartLookup)
+        {
+            return (System.Data.DataTable)RunPKLibraryClassFunction(200, "CSSharedFunctions", "BOM_GetSpecialOrderHardware", this, FamilyID, PartLookup);
+        }
+
         public TormeVex.Quotation.clsQuotation Quote { get; set; }
 
         public bool InSunRoomConfigurator { get; set; }

@@ -13,7 +13,7 @@ namespace WeltaRia
         /// The value rounded to a multiple of tolerance (a tolerance of 0 or less rounds to a whole
         /// number): up or down when the direction says so, else to the nearest, halves away from zero.
         /// </summary>
-        public double Round(double Value, double Tolerance, RoundingDirections Direction)
+        public static double Round(double Value, double Tolerance, RoundingDirections Direction)
         {
             if (Tolerance <= 0)
                 Tolerance = 1;
@@ -32,18 +32,18 @@ namespace WeltaRia
         }
 
         /// <summary>The value rounded to the nearest multiple of tolerance.</summary>
-        public double Round(double Value, double Tolerance)
+        public static double Round(double Value, double Tolerance)
         {
             return Round(Value, Tolerance, RoundingDirections.Nearest);
         }
 
         /// <summary>The value to that many decimals (as Math.Round, which a PK class's Round hides).</summary>
-        public double Round(double Value, int Decimals = 0)
+        public static double Round(double Value, int Decimals = 0)
         {
             return Math.Round(Value, Decimals);
         }
 
-        public decimal Round(decimal Value, int Decimals = 0)
+        public static decimal Round(decimal Value, int Decimals = 0)
         {
             return Math.Round(Value, Decimals);
         }

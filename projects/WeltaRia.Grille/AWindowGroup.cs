@@ -21,9 +21,9 @@ namespace WeltaRia
         public DimensionList Dimensions { get; set; } = new DimensionList();
 
         /// <summary>The windows of every windowset, in order.</summary>
-        public List<AWindow> GetAllWindows()
+        public WindowList GetAllWindows()
         {
-            List<AWindow> windows = new List<AWindow>();
+            WindowList windows = new WindowList();
             foreach (AWindowset windowset in WindowSets)
                 foreach (AWindow window in windowset.Windows)
                     windows.Add(window);

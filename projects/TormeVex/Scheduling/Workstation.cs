@@ -10,6 +10,9 @@ namespace TormeVex.Scheduling
 
         public string Dept { get; set; }
 
+        /// <summary>The days of lead time the workstation adds.</summary>
+        public int LeadTime { get; set; }
+
         public string Description { get; set; }
 
         public string Sequence { get; set; }

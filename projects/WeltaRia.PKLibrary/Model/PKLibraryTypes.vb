@@ -9,6 +9,8 @@ Public Class FrameGroup
     Public Property WIDs As New WindowList
     Public Property Mulls As New MullList
     Public Property GroupName As String = ""
+    ''' <summary>The outer segments of the group's units (CalcComLengthHelpers.GetOuterSegments).</summary>
+    Public Property OuterSegments As ArrayList
 End Class
 
 ''' <summary>The frame groups of a unit's common frame.</summary>

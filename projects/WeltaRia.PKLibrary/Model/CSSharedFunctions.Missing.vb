@@ -1,0 +1,129 @@
+' Members CSSharedFunctions calls and no part holds, written from their callers.
+
+Partial Public Class CSSharedFunctions
+
+    ''' <summary>
+    ''' Whether a unit needs a drawing (CC_IsDrawingRequired). No part holds the rule, so it stays
+    ''' plain: no unit asks for one.
+    ''' </summary>
+    Private Shared Function DrawingRequired(ByVal oWindow As Window) As Boolean
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' The time a user stamp carries (UserTimeStamp): this machine's local time; the label the
+    ''' caller appends is left as it is.
+    ''' </summary>
+    Private Shared Function GetDateTime(ByVal oLibrary As AVSALibrary, ByVal UseLocalTime As Boolean, ByRef Label As String, ByVal TimeZone As TimeZoneInfo) As Date
+        If TimeZone Is Nothing OrElse UseLocalTime Then Return Date.Now
+        Return TimeZoneInfo.ConvertTime(Date.Now, TimeZone)
+    End Function
+
+End Class
+
+''' <summary>The sub-unit names FindSubUnits is given by kind.</summary>
+Public Class CASUnitTypes
+    Public Const Glass As String = "Glass"
+End Class
+
+''' <summary>What SharedLibrary.GenerateFrameGroups groups: a window group's units joined by mulls of these types.</summary>
+Public Class GenerateFrameGroupsParam
+    Public Property WindowGroup As AWindowGroup
+    Public Property MullTypes As List(Of MullTypes)
+    ''' <summary>When set, only mulls whose selected option has this backend name join units.</summary>
+    Public Property MullOptionType As String = ""
+    Public Property GenerateOuterSegments As Boolean
+
+    Public Sub New(ByVal WindowGroup As AWindowGroup, ByVal MullTypes As List(Of MullTypes))
+        Me.WindowGroup = WindowGroup
+        Me.MullTypes = MullTypes
+    End Sub
+End Class
+
+Partial Public Class SharedLibrary
+
+    ''' <summary>
+    ''' The frame groups of a window group: units joined (directly or through others) by a mull of
+    ''' one of the given types, and of the given option when one is named, share a group; every
+    ''' other unit stands in a group of its own. Groups come in the order of their first unit.
+    ''' </summary>
+    Public Shared Function GenerateFrameGroups(ByVal Params As GenerateFrameGroupsParam) As FrameGroupCollection
+        Dim groups As New FrameGroupCollection
+        If Params Is Nothing OrElse Params.WindowGroup Is Nothing Then Return groups
+        Dim groupOf As New Dictionary(Of AWindow, FrameGroup)
+        For Each oWindow As AWindow In Params.WindowGroup.GetAllWindows()
+            Dim fg As New FrameGroup
+            fg.WIDs.Add(oWindow)
+            groupOf(oWindow) = fg
+            groups.Add(fg)
+        Next
+        For Each oWindowset As AWindowset In Params.WindowGroup.WindowSets
+            For Each oMull As Mull In oWindowset.mulls
+                If Params.MullTypes IsNot Nothing AndAlso Not Params.MullTypes.Contains(oMull.MullType) Then Continue For
+                If Not String.IsNullOrEmpty(Params.MullOptionType) AndAlso oMull.SelectedMullOptionBackendName <> Params.MullOptionType Then Continue For
+                Dim joined As New List(Of AWindow)
+                For Each side As WindowList In New WindowList() {oMull.LeftWindows, oMull.RightWindows, oMull.TopWindows, oMull.BottomWindows}
+                    For Each oWindow As AWindow In side
+                        If groupOf.ContainsKey(oWindow) Then joined.Add(oWindow)
+                    Next
+                Next
+                If joined.Count = 0 Then Continue For
+                Dim target As FrameGroup = groupOf(joined(0))
+                For Each oWindow As AWindow In joined
+                    Dim other As FrameGroup = groupOf(oWindow)
+                    If other Is target Then Continue For
+                    For Each moved As AWindow In other.WIDs
+                        target.WIDs.Add(moved)
+                        groupOf(moved) = target
+                    Next
+                    For Each moved As Mull In other.Mulls
+                        target.Mulls.Add(moved)
+                    Next
+                    groups.Remove(other)
+                Next
+                If Not target.Mulls.Contains(oMull) Then target.Mulls.Add(oMull)
+            Next
+        Next
+        If Params.GenerateOuterSegments Then
+            For Each fg As FrameGroup In groups
+                fg.OuterSegments = CalcComLengthHelpers.GetOuterSegments(fg.WIDs)
+            Next
+        End If
+        Return groups
+    End Function
+
+End Class
+
+Partial Public MustInherit Class AAdvacnedDrawingParametric
+
+    ''' <summary>True when the shape has components and each one starts where the one before it (the last, for the first) ends.</summary>
+    Public ReadOnly Property IsClosedShape As Boolean
+        Get
+            If Components Is Nothing OrElse Components.Count = 0 Then Return False
+            For I As Integer = 0 To Components.Count - 1
+                Dim previous As IComponent = Components(If(I = 0, Components.Count - 1, I - 1))
+                Dim current As IComponent = Components(I)
+                If Math.Abs(current.StartPoint.X - previous.EndPoint.X) > NonCS_CommonConstants.GenericLineTolerance OrElse
+                   Math.Abs(current.StartPoint.Y - previous.EndPoint.Y) > NonCS_CommonConstants.GenericLineTolerance Then Return False
+            Next
+            Return True
+        End Get
+    End Property
+
+End Class
+
+''' <summary>The cut angles of a radius segment and whether a straight cut is obtuse, which the BOM's cut angles read.</summary>
+Partial Public Structure CompSegment
+    Dim RadiusStartCutAngle As Double
+    Dim RadiusEndCutAngle As Double
+    Dim StartCutAngleObtuse As Boolean
+    Dim EndCutAngleObtuse As Boolean
+End Structure
+
+''' <summary>The tenon offsets of the frame's sides.</summary>
+Partial Public Structure CompSettings
+    Dim TenonSillO As Single
+    Dim TenonLeftSideO As Single
+    Dim TenonRightSideO As Single
+    Dim TenonHeadO As Single
+End Structure
