@@ -60,7 +60,7 @@ Partial Public Class SharedLibrary
         For Each oWindowset As AWindowset In Params.WindowGroup.WindowSets
             For Each oMull As Mull In oWindowset.mulls
                 If Params.MullTypes IsNot Nothing AndAlso Not Params.MullTypes.Contains(oMull.MullType) Then Continue For
-                If Not String.IsNullOrEmpty(Params.MullOptionType) AndAlso oMull.SelectedMullOptionBackendName <> Params.MullOptionType Then Continue For
+                If Not String.IsNullOrEmpty(Params.MullOptionType) AndAlso (oMull.SelectedMullOption Is Nothing OrElse oMull.SelectedMullOption.BackendName <> Params.MullOptionType) Then Continue For
                 Dim joined As New List(Of AWindow)
                 For Each side As WindowList In New WindowList() {oMull.LeftWindows, oMull.RightWindows, oMull.TopWindows, oMull.BottomWindows}
                     For Each oWindow As AWindow In side

@@ -4,11 +4,7 @@ Namespace Global.WeltaRia
     Public Class Window
         Inherits AWindow
 
-        Public Property ParentWindowset As AWindowset
-
         Public Property SeqID As Integer
-
-        Public Property SeriesName As String
 
         ''' <summary>The program's own grille logic is not here.</summary>
         Public Overrides Sub GrilleAppChange()
