@@ -1,6 +1,10 @@
 namespace WeltaRia
 {
-    /// <summary>The kind of a segment of an outline: Line (the default) or Radius first, as the editor numbers them, then the other names the PK libraries use.</summary>
+    /// <summary>
+    /// The kind of a segment of an outline: Line (the default) or Radius first, as the editor numbers
+    /// them, then the other kinds. The PK libraries name a line and a radius also by other names
+    /// (LineSeg, eLine, stLine..., RadSeg, eRadius, stRadius...): those are the same two kinds.
+    /// </summary>
     public enum SegmentTypes
     {
         Line,
@@ -8,17 +12,17 @@ namespace WeltaRia
         Arc,
         Circle,
         Coped,
-        eLine,
-        eRadius,
-        LineSeg,
-        LineSegment,
-        LineSegmentType,
         Middle,
-        RadiusSegment,
-        RadiusSegmentType,
-        RadSeg,
-        Segment_Radius,
-        stLine,
-        stRadius
+        eLine = Line,
+        LineSeg = Line,
+        LineSegment = Line,
+        LineSegmentType = Line,
+        stLine = Line,
+        eRadius = Radius,
+        RadiusSegment = Radius,
+        RadiusSegmentType = Radius,
+        RadSeg = Radius,
+        Segment_Radius = Radius,
+        stRadius = Radius
     }
 }

@@ -5,9 +5,9 @@ namespace WeltaRia
 {
     /// <summary>
     /// A list of windows: the windows of a window set or a rule, a window's sub-units. The rules
-    /// read it as the ArrayList it is, and index it as windows.
+    /// read it as the ArrayList it is, and index it as windows (or take them as a sequence of windows).
     /// </summary>
-    public class WindowList : ArrayList
+    public class WindowList : ArrayList, IEnumerable<AWindow>
     {
         public WindowList()
         {
@@ -23,6 +23,12 @@ namespace WeltaRia
         {
             get { return (AWindow)base[index]; }
             set { base[index] = value; }
+        }
+
+        IEnumerator<AWindow> IEnumerable<AWindow>.GetEnumerator()
+        {
+            foreach (AWindow window in this)
+                yield return window;
         }
     }
 }
