@@ -711,7 +711,7 @@ namespace TormeVex
 
     public enum ErrorTypes
     {
-        Error, Warning, Information
+        Error, Warning, Information, Other
     }
 
     public enum ExcludeFromVendorExportChangedType

@@ -38,7 +38,8 @@ namespace TormeVex
         public string GenState { get; set; }
         public string GenZip { get; set; }
 
-        public List<Guid> ClientIDs { get; set; }
+        public List<Guid> ClientIDs { get; set; } = new List<Guid>();
+        public string Comment { get; set; }
         public float MarginPctPreference { get; set; }
         public float MarginAmtPreference { get; set; }
         public double Tax1Preference { get; set; }

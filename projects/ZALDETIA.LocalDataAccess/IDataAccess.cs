@@ -49,5 +49,15 @@ namespace ZALDETIA.IDataAccess
 
         /// <summary>The publish version of the brand in the PK version; -1 when none is known.</summary>
         int GetPublishVersion(int brandID, int pkVersion);
+
+        /// <summary>The user's clients (NameGUID) by name; a manufacturer's are all clients.</summary>
+        System.Collections.ArrayList GetClientsForUser(Guid UserID, bool bManufacturer, bool DisplayIntegrationID);
+
+        TormeVex.POLineItemStatusCodeList GetPOHeaderStatusCodes();
+
+        TormeVex.Brands.CPBrandList GetAllBrands(bool ActiveBrandsOnly);
+
+        /// <summary>The pricing profile with its preferences; null when there is none with that ID.</summary>
+        TormeVex.Preferences.PricingProfile GetPricingProfile(int ProfileID);
     }
 }

@@ -12,7 +12,7 @@ namespace ZALDETIA.LocalDataAccess
     {
         private const int cNumberOfExtraFields = 25;
 
-        private const string cClientsTable = "CREATE TABLE IF NOT EXISTS Clients (ClientID GUID PRIMARY KEY, ExtraField1 TEXT, ExtraField2 TEXT, ExtraField3 TEXT, ExtraField4 TEXT, ExtraField5 TEXT, ExtraField6 TEXT, ExtraField7 TEXT, ExtraField8 TEXT, ExtraField9 TEXT, ExtraField10 TEXT, ExtraField11 TEXT, ExtraField12 TEXT, ExtraField13 TEXT, ExtraField14 TEXT, ExtraField15 TEXT, ExtraField16 TEXT, ExtraField17 TEXT, ExtraField18 TEXT, ExtraField19 TEXT, ExtraField20 TEXT, ExtraField21 TEXT, ExtraField22 TEXT, ExtraField23 TEXT, ExtraField24 TEXT, ExtraField25 TEXT)";
+        private const string cClientsTable = "CREATE TABLE IF NOT EXISTS Clients (ClientID GUID PRIMARY KEY, ClientName TEXT, IntegrationID TEXT, ExtraField1 TEXT, ExtraField2 TEXT, ExtraField3 TEXT, ExtraField4 TEXT, ExtraField5 TEXT, ExtraField6 TEXT, ExtraField7 TEXT, ExtraField8 TEXT, ExtraField9 TEXT, ExtraField10 TEXT, ExtraField11 TEXT, ExtraField12 TEXT, ExtraField13 TEXT, ExtraField14 TEXT, ExtraField15 TEXT, ExtraField16 TEXT, ExtraField17 TEXT, ExtraField18 TEXT, ExtraField19 TEXT, ExtraField20 TEXT, ExtraField21 TEXT, ExtraField22 TEXT, ExtraField23 TEXT, ExtraField24 TEXT, ExtraField25 TEXT)";
 
         private const string cProductGroupShippingBranchesTable = "CREATE TABLE IF NOT EXISTS ProductGroupShippingBranches (ProductGroupName TEXT, ShippingBranchID GUID)";
 

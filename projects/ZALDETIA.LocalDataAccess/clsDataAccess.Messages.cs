@@ -23,7 +23,11 @@ namespace ZALDETIA.LocalDataAccess
             "CREATE TABLE IF NOT EXISTS ExcludedDates (ID INTEGER PRIMARY KEY, ExcludedDay DATETIME)",
             "CREATE TABLE IF NOT EXISTS PresetDiscountEffectiveDates (PresetDiscountID GUID, Value REAL, StartDate DATETIME, EndDate DATETIME, LastUpdated DATETIME)",
             cClientsTable,
-            cProductGroupShippingBranchesTable
+            cProductGroupShippingBranchesTable,
+            cUsersToClientsTable,
+            cPOHeaderStatusCodesTable,
+            cBrandsTable,
+            cPricingProfilesTable
         };
 
         private const string cMessageColumns = "MessageID, UserID, MessageName, MessageText, MessageDate, BackGroundProcessing, DisplayMessageToUser, ProcessingFinished, MessageRead, ErrorOccurred, ErrorMessage, ReasonCode";

@@ -86,6 +86,10 @@ namespace ResourceScheduling.Tests
         public Guid UserID { get { throw new NotSupportedException(); } }
         public Guid GetConfiguratorID(ConfiguratorTypes type) { throw new NotSupportedException(); }
         public ZALDETIA.IDataAccess.QuoteLimitedInfo GetQuoteLimitedInfo(Guid QuoteID, bool LoadChildren) { throw new NotSupportedException(); }
+        public System.Collections.ArrayList GetClientsForUser(Guid UserID, bool bManufacturer, bool DisplayIntegrationID) { throw new NotSupportedException(); }
+        public POLineItemStatusCodeList GetPOHeaderStatusCodes() { throw new NotSupportedException(); }
+        public TormeVex.Brands.CPBrandList GetAllBrands(bool ActiveBrandsOnly) { throw new NotSupportedException(); }
+        public TormeVex.Preferences.PricingProfile GetPricingProfile(int ProfileID) { throw new NotSupportedException(); }
     }
 
     internal static class Ui

@@ -12,7 +12,10 @@ namespace TormeVex.Preferences
             User
         }
 
-        public Preferences.clsPreferencesList ProfilePreferenceGroups { get; set; } = new Preferences.clsPreferencesList();
+        public PricingProfilePreferenceGroups ProfilePreferenceGroups { get; set; } = new PricingProfilePreferenceGroups();
+
+        /// <summary>The profile's values were edited for one contact: it is saved by its groups, not by its ID.</summary>
+        public bool Overridden { get; set; }
 
         public List<PricingProfileAssociation> ProfileAssociations { get; set; }
 
@@ -21,6 +24,12 @@ namespace TormeVex.Preferences
         public DateTime StartDate { get; set; }
         public DateTime EndDate { get; set; }
         public Quotation.MarkupTypes MarkupType { get; set; }
+
+        /// <summary>Today lies between the start and end dates; no end date (MinValue) leaves it open.</summary>
+        public bool IsActiveToday()
+        {
+            return DateTime.Today >= StartDate.Date && (EndDate == DateTime.MinValue || DateTime.Today <= EndDate.Date);
+        }
 
     }
 }

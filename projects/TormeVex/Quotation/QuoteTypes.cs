@@ -5,6 +5,7 @@ namespace TormeVex.Quotation
     {
         Standard = 0,
         TwoStep,
-        Dealer
+        Dealer,
+        Transfer
     }
 }
