@@ -149,6 +149,31 @@ namespace ZALDETIA.Contacts.Tests
             Assert.DoesNotContain("Billing", tabs.TabPages.Cast<TabPage>().Select(p => p.Text));
         }
 
+        private static void Click(Control owner, string name)
+        {
+            typeof(Button).GetMethod("OnClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(owner.Controls.Find(name, true).Single(), new object[] { EventArgs.Empty });
+        }
+
+        [Fact]
+        public void JobInfoComesFromTheConfiguredSearchOrElseFromShipping()
+        {
+            string search = "CustomInstallAt=\"True\" CustomerSearchAssembly=\"ZALDETIA.Contacts.Tests\" CustomerSearchClass=\"zaldetia.contacts.tests.installatsearch\"";
+            ContactsControl control = Control(App(search, ""), ContactsControl.ControlLocation.PopupForm);
+            control.ContactsData = new ClientsStruct { ShipName = "Acme", ShipCity = "Springfield" };
+            Click(control.JobInfoControl, "butSameAsShipping");
+            Assert.Equal("Site of Acme", Box(control.JobInfoControl, "txtName").Text);
+            Assert.Equal("", Box(control.JobInfoControl, "txtCity").Text);
+
+            // A two-step user bypasses the search: the shipping address is copied.
+            control = Control(App(search, "TwoStepUser"), ContactsControl.ControlLocation.PopupForm);
+            control.ContactsData = new ClientsStruct { ShipName = "Acme", ShipCity = "Springfield" };
+            Click(control.JobInfoControl, "butSameAsShipping");
+            Assert.Equal("Acme", Box(control.JobInfoControl, "txtName").Text);
+            Assert.Equal("Springfield", Box(control.JobInfoControl, "txtCity").Text);
+
+            Assert.Throws<ApplicationException>(() => Control(App("CustomInstallAt=\"True\" CustomerSearchAssembly=\"ZALDETIA.Contacts.Tests\" CustomerSearchClass=\"NoSuchSearch\"", ""), ContactsControl.ControlLocation.PopupForm));
+        }
+
         [Fact]
         public void APricingProfileIsLoadedFromTheLocalDatabaseAndAnEditOverridesIt()
         {
