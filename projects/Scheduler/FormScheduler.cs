@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
+using ZALDETIA.SchedulerNET.BarCoding;
 
 namespace ZALDETIA.SchedulerNET
 {
@@ -38,6 +39,7 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Schedules", "Data Archive", () => new FormDataArchive(m_oDataAccess, m_oConfig));
             AddScreen("Purchasing", "Landed Cost Templates", () => { FormLandedCostTemplates form = new FormLandedCostTemplates(); form.Initialize(m_oDataAccess, m_oAppObject, Icon); return form; });
             AddScreen("Purchasing", "Vendor Discount Templates", () => { FormVendorDiscountTemplates form = new FormVendorDiscountTemplates(); form.Initialize(m_oDataAccess, Icon); return form; });
+            AddScreen("Bar Coding", "Receive Parts", () => { FormReceiveParts form = new FormReceiveParts(); form.Initialize(m_oDataAccess, m_oConfig); return form; });
         }
 
         /// <summary>The entries, as "area/screen".</summary>

@@ -56,6 +56,19 @@ namespace ZALDETIA.SchedulerNET.Tests
             Writes.Add((Include ? "include " : "exclude ") + StartDate.ToString("MM/dd") + "-" + EndDate.ToString("MM/dd") + " days " + Days + " schedules " + string.Join(",", ScheduleIDs));
         }
 
+        public Dictionary<string, PurchaseOrderInfo> PurchaseOrders = new Dictionary<string, PurchaseOrderInfo>();
+
+        public override PurchaseOrderInfo GetPurchaseOrder(string PurchaseOrderNumber, bool IncludePurchasedParts)
+        {
+            PurchaseOrderInfo order;
+            return PurchaseOrders.TryGetValue(PurchaseOrderNumber, out order) ? order : null;
+        }
+
+        public override List<SubLocation> GetSubLocationsSorted(int LocationID)
+        {
+            return new List<SubLocation>();
+        }
+
         public override DataTable GetScanWorkOrderCompleteQueueInfo()
         {
             return CompleteQueue;
@@ -206,6 +219,33 @@ namespace ZALDETIA.SchedulerNET.Tests
                 DataGridViewRow workOrder = Find<DataGridView>(queue, "dgvWorkOrders").Rows[0];
                 Assert.Equal("WO-1001", workOrder.Cells["colWorkOrder"].Value);
                 Assert.Equal("Yes", workOrder.Cells["colChildAssm"].Value);
+            }
+        }
+
+        [Fact]
+        public void ReceivingPartsShowsAScannedPurchaseOrderWithItsPartsAndRefusesOneNotApproved()
+        {
+            m_oData.PurchaseOrders.Add("PO-77", new PurchaseOrderInfo { PurchaseOrderNumber = "PO-77", Status = PurchasedPartStatusEnum.Approved, VendorName = "Acme Glass",
+                PurchasedParts = new List<PurchasedPartInfo> { new PurchasedPartInfo { PurchasedPartsGroupsID = 4, PartCode = "IG-3040", Quantity = 6, PurchaseUoM = "EA" } } });
+            m_oData.PurchaseOrders.Add("PO-78", new PurchaseOrderInfo { PurchaseOrderNumber = "PO-78", Status = PurchasedPartStatusEnum.NotApproved });
+
+            using (Form receive = (Form)m_oWindow.OpenScreen("Bar Coding/Receive Parts"))
+            {
+                TextBox scanner = Find<TextBox>(receive, "txtInput");
+                Action<string> scan = code =>
+                {
+                    foreach (char c in code + "\r")
+                        typeof(Control).GetMethod("OnKeyPress", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(scanner, new object[] { new KeyPressEventArgs(c) });
+                };
+
+                scan("PO-77");
+                Assert.Equal("PO #PO-77 found.", Find<Label>(receive, "lblScanStatus").Text);
+                Assert.Equal("Acme Glass", Find<Label>(receive, "lblVendorName").Text);
+                Assert.Equal("IG-3040", Find<ListView>(receive, "lvPurchasedParts").Items.Cast<ListViewItem>().Single().Text);
+
+                scan("PO-78");
+                Assert.Equal("PO is not approved and can not be received", Find<Label>(receive, "lblFormStatus").Text);
+                Assert.Equal(Color.Red, Find<Panel>(receive, "panelFormStatus").BackColor);
             }
         }
     }

@@ -11,7 +11,7 @@ namespace ZALDETIA.SchedulerNET.Properties {
     [global::System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Globalization", "CA1303:Do not pass literals as localized parameters", Justification="We don\'t want our Debug/Error strings to be localized")]
     [global::System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1812:AvoidUninstantiatedInternalClasses", Justification="The class will be instantiated by the .Designer, which looks for the StronglyType" +
         "dResource attributes and avoids inlining of string literals by the C# compiler.")]
-    internal class Resources {
+    internal partial class Resources {
         
         private static global::System.Resources.ResourceManager resourceMan;
         
