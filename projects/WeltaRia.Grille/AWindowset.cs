@@ -56,15 +56,15 @@ namespace WeltaRia
 
         public TormeVex.ProductGroups.FilteringTypes FilterType { get; set; }
 
-        public FacingTypes Facing { get; set; }
+        public virtual FacingTypes Facing { get; set; }
 
-        public AnsweredBy FacingAnsweredBy { get; set; }
+        public virtual AnsweredBy FacingAnsweredBy { get; set; }
 
         public bool Stackable { get; set; }
 
         public bool KeepGrowVisible { get; set; }
 
-        public bool AllowCenterStack { get; set; }
+        public virtual bool AllowCenterStack { get; set; }
 
         public ZALDETIAArrayList3 Standards { get; set; }
 

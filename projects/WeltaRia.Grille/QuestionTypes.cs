@@ -136,5 +136,6 @@ namespace WeltaRia
         Yes_No,
         Integer,
         FreeFormString,
+        Memo,
     }
 }

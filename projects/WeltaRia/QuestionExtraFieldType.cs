@@ -9,6 +9,7 @@ namespace WeltaRia
         QuestionInstanceStatus,
         WindowSetStatus,
         AnswerIdentifier,
-        DataMethod
+        DataMethod,
+        Undefined,
     }
 }
