@@ -109,7 +109,13 @@ namespace TormeVex
         User_Without_Rule,
         UserAnswered,
         UserInput,
-        VSASystem
+        VSASystem,
+        Engine,
+        Generated_Value,
+        Pattern,
+        PatternCode,
+        Program,
+        SystemDefault
     }
 
     /// <summary>

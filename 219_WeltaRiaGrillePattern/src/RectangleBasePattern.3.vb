@@ -60,6 +60,7 @@ Partial Public MustInherit Class RectangleBasePattern
         Dim dCenterAng1 As Single
         Dim dCenterAng2 As Single
         Dim dCenterAngleMidPoint As Single
+        Dim dOldBarThickness As Single
         Dim bUseArchBar As Boolean
 
         Dim dCurrentX As Single

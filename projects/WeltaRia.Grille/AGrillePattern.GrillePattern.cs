@@ -6,6 +6,9 @@ namespace WeltaRia
         public AWindow window { get; set; }
         public AGrilleApp Grilleapp { get; set; }
 
+        /// <summary>The grille engine of that window, or null.</summary>
+        public WeltaRia.Grille.AGrilleEngine grilleEngine => window?.GrilleEngine;
+
         /// <summary>Answers a changed question of the pattern; a PK grille pattern lays its bars out again.</summary>
         public virtual void QuestionChangeLogic(Question ChangedQuestion, Question OriginalQuestion)
         {

@@ -77,5 +77,6 @@ namespace WeltaRia
         Winset,
         WinSplit,
         Local,
+        Hard
     }
 }

@@ -25,6 +25,7 @@ namespace WeltaRia
         Unknown,
         User,
         Visibility_Executed,
-        Visible
+        Visible,
+        Yes
     }
 }

@@ -43,6 +43,8 @@ namespace WeltaRia
         Standard,
         T_to_B,
         Top,
-        ViewedFromInside
+        ViewedFromInside,
+        Exterior,
+        Undefined
     }
 }

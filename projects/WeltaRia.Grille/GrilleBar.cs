@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>One bar of a grille pattern.</summary>
-    public class GrilleBar
+    public partial class GrilleBar
     {
         public GrilleBarTypes GrilleBarType { get; set; }
 

@@ -47,6 +47,16 @@ namespace WeltaRia
         Vertical,
         Vertical_Cut_for_Location_of_Horizontal,
         VerticalBar,
-        VRoll
+        VRoll,
+        Angled,
+        Checkrail,
+        Custom_Bar,
+        FullCircle,
+        grillebar,
+        grilledot,
+        Mull,
+        None,
+        RadiusGrilleBar,
+        REQUESTED
     }
 }

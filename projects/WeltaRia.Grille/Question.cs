@@ -7,7 +7,7 @@ using TormeVex;
 
 namespace WeltaRia
 {
-    public class Question : TormeVex.ProductGroups.ProductGroupInterface, IInfoLinkEntity
+    public partial class Question : TormeVex.ProductGroups.ProductGroupInterface, IInfoLinkEntity
     {
         public Guid QuestionID { get; set; } = Guid.NewGuid();
         public string BackendName { get; set; }

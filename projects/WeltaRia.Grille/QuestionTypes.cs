@@ -136,5 +136,10 @@ namespace WeltaRia
         Yes_No,
         Integer,
         FreeFormString,
+        Boolean,
+        CustomList,
+        SingleChoice,
+        SingleNumber,
+        StandardList
     }
 }

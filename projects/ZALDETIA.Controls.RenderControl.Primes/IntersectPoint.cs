@@ -9,6 +9,15 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         None,
         OnOne,
         OnTwo,
-        OnBoth
+        OnBoth,
+        Neither = None,
+        First = OnOne,
+        IntersectPoint1 = OnOne,
+        Point1 = OnOne,
+        Second = OnTwo,
+        IntersectPoint2 = OnTwo,
+        Point2 = OnTwo,
+        Both = OnBoth,
+        Point1AndPoint2 = OnBoth
     }
 }

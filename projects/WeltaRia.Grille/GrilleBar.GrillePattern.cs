@@ -1,0 +1,22 @@
+using System.Collections.Generic;
+using System.Windows;
+
+namespace WeltaRia
+{
+    /// <summary>How a bar's face is filled when it is drawn.</summary>
+    public enum GrilleBarFillType
+    {
+        None,
+        NA
+    }
+
+    public partial class GrilleBar
+    {
+        public GrilleBarFillType FillType { get; set; }
+
+        /// <summary>The bar as a mesh: its corner positions, their texture coordinates and the triangles over them.</summary>
+        public List<Point> Positions { get; set; }
+        public List<Point> RelativeTextureCoordinates { get; set; }
+        public List<int> TriangleIndices { get; set; }
+    }
+}

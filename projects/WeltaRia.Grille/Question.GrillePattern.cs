@@ -1,0 +1,21 @@
+using TormeVex;
+
+namespace WeltaRia
+{
+    public partial class Question
+    {
+        /// <summary>Selects the answer and records who answered.</summary>
+        public void SetCurrentAnswerAndAnsweredBy(Answer answer, AnsweredBy answeredBy)
+        {
+            CurrentAnswer = answer;
+            AnsweredBy = answeredBy;
+        }
+
+        /// <summary>Sets the text value and records who answered.</summary>
+        public void SetCurrentStringValueAndAnsweredBy(string Value, AnsweredBy answeredBy)
+        {
+            CurrentStringValue = Value;
+            AnsweredBy = answeredBy;
+        }
+    }
+}
