@@ -27,5 +27,6 @@ namespace WeltaRia
         Visibility_Executed,
         Visible,
         AlwaysDisplay,
+        Yes
     }
 }

@@ -137,5 +137,10 @@ namespace WeltaRia
         Integer,
         FreeFormString,
         Memo,
+        Boolean,
+        CustomList,
+        SingleChoice,
+        SingleNumber,
+        StandardList
     }
 }
