@@ -1,6 +1,9 @@
 using System;
+using System.Collections.Generic;
 using System.Windows.Forms;
 using TormeVex;
+using TormeVex.Quotation;
+using WeltaRia.BraberenResources;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.ApplicationObject;
 
@@ -16,11 +19,21 @@ namespace WeltaRia.ClientApplication
         private readonly clsApplicationObject AppObject;
         private readonly AProgrammingPoints m_oProgrammingPoints;
         private VendorRemoteHost m_oVendorHost;
+        private readonly SimpleQuoteOperations oSQO;
+        /// <summary>The quotes open in the window, by quote ID.</summary>
+        private readonly Dictionary<Guid, CurrentQuote> m_oCQ = new Dictionary<Guid, CurrentQuote>();
+        private QuoteControl m_oQuoteControl;
+        private MainMenu mainMenu1;
+        private MenuItem menuItemTools;
+        private MenuItem menuItemSetBraberenPassword;
+        private MenuItem menuItemBraberenViews;
+        private MenuItem menuItemFaxQueue;
 
         public Form1(clsApplicationObject AppObject, AProgrammingPoints ProgrammingPoints)
         {
             this.AppObject = AppObject;
             m_oProgrammingPoints = ProgrammingPoints;
+            oSQO = new SimpleQuoteOperations(AppObject);
             InitializeComponent();
             if (AppObject.AppConfig.AllowUsageAsVendorSystem)
             {
@@ -31,12 +44,63 @@ namespace WeltaRia.ClientApplication
 
         private void InitializeComponent()
         {
+            this.m_oQuoteControl = new QuoteControl();
+            this.mainMenu1 = new MainMenu();
+            this.menuItemTools = new MenuItem();
+            this.menuItemSetBraberenPassword = new MenuItem();
+            this.menuItemBraberenViews = new MenuItem();
+            this.menuItemFaxQueue = new MenuItem();
             this.SuspendLayout();
+            this.m_oQuoteControl.Dock = DockStyle.Fill;
+            this.m_oQuoteControl.Name = "m_oQuoteControl";
+            this.mainMenu1.MenuItems.Add(this.menuItemTools);
+            this.menuItemTools.Text = "&Tools";
+            this.menuItemTools.MenuItems.AddRange(new MenuItem[] { this.menuItemSetBraberenPassword, this.menuItemBraberenViews, this.menuItemFaxQueue });
+            this.menuItemSetBraberenPassword.Text = "Set Local Database &Password...";
+            this.menuItemSetBraberenPassword.Click += new EventHandler(this.menuItemSetBraberenPassword_Click);
+            this.menuItemBraberenViews.Text = "Braberen &Views...";
+            this.menuItemBraberenViews.Click += new EventHandler(this.menuItemBraberenViews_Click);
+            this.menuItemFaxQueue.Text = "&Fax Queue...";
+            this.menuItemFaxQueue.Click += new EventHandler(this.menuItemFaxQueue_Click);
+            this.Controls.Add(this.m_oQuoteControl);
+            this.Menu = this.mainMenu1;
             this.ClientSize = new System.Drawing.Size(1024, 700);
             this.Name = "Form1";
             this.Text = string.IsNullOrEmpty(AppObject.AppConfig.ApplicationName) ? "ParadigmPlus" : AppObject.AppConfig.ApplicationName;
             this.FormClosed += new FormClosedEventHandler(this.Form1_FormClosed);
             this.ResumeLayout(false);
+        }
+
+        /// <summary>Shows the quote's changed names and marks it changed.</summary>
+        private void Form_UpdateTheWorld(clsQuotation oQuote)
+        {
+            if (m_oQuoteControl.MasterControls.ContainsKey(oQuote.QuotationID))
+                m_oQuoteControl.UpdateQuoteTabName(oQuote.QuotationID);
+            oQuote.OnSetQuoteDirty(true, oQuote);
+        }
+
+        /// <summary>
+        /// Deletes the quote and its child quotes (alternates, templates) from the local database,
+        /// after the user agrees unless SkipConfirmation; an open quote is refused.
+        /// </summary>
+        public void OnDeleteQuote(Guid gQuoteID, bool SkipConfirmation)
+        {
+            if (m_oCQ.ContainsKey(gQuoteID))
+            {
+                ZALDETIABox.Show(Strings.ThisQuoteIsCurrentlyOpen, Strings.DeleteQuote, MessageBoxButtons.OK);
+                return;
+            }
+            if (!SkipConfirmation && ZALDETIABox.Show(Strings.DoYouWantToDeleteThisQuote, Strings.DeleteQuote, MessageBoxButtons.YesNo) != DialogResult.Yes)
+                return;
+            ZALDETIA.IDataAccess.QuoteLimitedInfo oInfo = AppObject.LocalDataAccess.GetQuoteLimitedInfo(gQuoteID, false);
+            if (oInfo != null && oInfo.HasChildQuotes)
+            {
+                clsQuotation oQuote = new clsQuotation { QuotationID = gQuoteID };
+                AppObject.LocalDataAccess.LoadQuote(ref oQuote, false);
+                foreach (QuoteRelationShip oChild in oQuote.ChildQuotes)
+                    OnDeleteQuote(oChild.ChildID, true);
+            }
+            AppObject.LocalDataAccess.DeleteQuote(gQuoteID);
         }
 
         private void Form1_FormClosed(object sender, FormClosedEventArgs e)

@@ -59,6 +59,7 @@ namespace WeltaRia.ClientApplication
 
 		#region Base Implementation
 
+#if CONFIGURATOR // waits for the configurator (issue 18): PerformUpdateLineItems updates the lines through it; the header controls serve only the copy
         #region Copy Quote 
 
 		//
@@ -777,6 +778,7 @@ namespace WeltaRia.ClientApplication
 
 		#endregion
         #endregion
+#endif
         #region Star/View/Set Behavior
         /// <summary>
         /// Handle view xml from project control.

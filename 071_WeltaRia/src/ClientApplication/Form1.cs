@@ -45,6 +45,7 @@ namespace WeltaRia.ClientApplication
 
         #region OnCreateAlternate
 
+#if CONFIGURATOR // waits for the configurator (issue 18): PerformUpdateLineItems updates the lines through it
         /// <summary>
         /// Creates an alternate of the quote and returns false on any cancel or failure. Passing
         /// null options shows the alternate dialog so the user can choose them.
@@ -484,6 +485,7 @@ namespace WeltaRia.ClientApplication
 
             return true;
         }
+#endif
 
         private void OnSuggestionTriggeredActionEventFromCustomUI(SuggestionTriggeredActionFromCustomRegionEventArgs args)
         {
@@ -596,6 +598,7 @@ namespace WeltaRia.ClientApplication
 
         #region RemoteVendorCallBacks
 
+#if CONFIGURATOR // waits for the configurator (issue 18): the quote load updates the lines through it
         /// <summary>
         /// Opens a quote for use by a remote vendor process
         /// </summary>
@@ -642,11 +645,13 @@ namespace WeltaRia.ClientApplication
             }
             return foundqt;
         }
+#endif
 
 
         #endregion
 
         #region ProgrammingCallBacks
+#if CONFIGURATOR // the copy (Form1.2.cs) waits for the configurator; SendQuote is in no part
         /// <overloads>
         /// <summary>
         /// Copies a quote
@@ -695,6 +700,7 @@ namespace WeltaRia.ClientApplication
             // Passes false and an empty string as the defaults for the remaining parameters.
             return OnCopyQuote(gQuoteID, Options, false, string.Empty);
         }
+#endif
         #endregion
     }
 }

@@ -27,6 +27,7 @@ namespace TormeVex.Quotation
         DELETED,
         TEMPLATE,
         Quote,
-        New_quote
+        New_quote,
+        Inactive
     }
 }

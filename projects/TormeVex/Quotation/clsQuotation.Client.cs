@@ -6,6 +6,25 @@ namespace TormeVex.Quotation
     /// <summary>The members the quoting client (ParadigmPlus) and its quote operations use.</summary>
     public partial class clsQuotation
     {
+        public clsQuotation()
+        {
+        }
+
+        /// <summary>A quote worked on by the user and machine of the tag.</summary>
+        public clsQuotation(PersonalInfoTag oPIT)
+        {
+            PIT = oPIT;
+        }
+
+        /// <summary>Raised when the quote is marked changed (true) or saved (false), for the windows that show it.</summary>
+        public event Action<bool, clsQuotation> SetQuoteDirty;
+
+        public void OnSetQuoteDirty(bool Dirty, clsQuotation Quote)
+        {
+            if (SetQuoteDirty != null)
+                SetQuoteDirty(Dirty, Quote);
+        }
+
         /// <summary>The quote's totals before its discounts.</summary>
         public double TotalDealerPriceWithoutDiscount { get; set; }
         public double TotalCustomerPriceWithoutDiscount { get; set; }

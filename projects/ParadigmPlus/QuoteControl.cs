@@ -1,0 +1,42 @@
+using System;
+using System.Collections.Generic;
+using System.Windows.Forms;
+using TormeVex.Quotation;
+
+namespace WeltaRia.ClientApplication
+{
+    /// <summary>The main window's quote tabs: a page (master control) for each quote on screen.</summary>
+    public class QuoteControl : TabControl
+    {
+        public Dictionary<Guid, MasterControl> MasterControls { get; } = new Dictionary<Guid, MasterControl>();
+
+        /// <summary>The quote of the selected page; null when none is shown.</summary>
+        public clsQuotation CurrentQuote
+        {
+            get { return SelectedTab is MasterControl ? ((MasterControl)SelectedTab).Quote : null; }
+        }
+
+        /// <summary>Brings the quote's page to the front, on the given tab (null keeps its tab).</summary>
+        public void DisplayQuote(Guid QuoteID, string Tab)
+        {
+            MasterControl oMasterControl = MasterControls[QuoteID];
+            if (Tab != null)
+                oMasterControl.CurrentDisplayedTab = Tab;
+            SelectedTab = oMasterControl;
+        }
+
+        /// <summary>The page shows the quote's project and quote name.</summary>
+        public void UpdateQuoteTabName(Guid QuoteID)
+        {
+            MasterControl oMasterControl = MasterControls[QuoteID];
+            oMasterControl.Text = oMasterControl.Quote.ProjectName + " - " + oMasterControl.Quote.QuotationName;
+        }
+    }
+
+    /// <summary>The page of one quote and the tab of it on screen.</summary>
+    public class MasterControl : TabPage
+    {
+        public clsQuotation Quote { get; set; }
+        public string CurrentDisplayedTab { get; set; }
+    }
+}

@@ -1,0 +1,120 @@
+using System;
+using System.Data.Common;
+using System.Data.SQLite;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using Moq;
+using TormeVex;
+using TormeVex.Quotation;
+using WeltaRia.ClientApplication;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.IDataAccess;
+
+namespace ParadigmPlus.Tests
+{
+    /// <summary>Form1's quote callbacks, as the project tree calls them, on quotes in the signed-in user's local database.</summary>
+    public class Form1Tests : IDisposable
+    {
+        readonly ProgramTests m_oClientFolder = new ProgramTests();
+        readonly clsApplicationObject m_oAppObject;
+        readonly Form1 m_oForm;
+
+        public Form1Tests()
+        {
+            // One vendor host a process: the vendor's test starts it.
+            string sConfig = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(typeof(Form1Tests).Assembly.Location), "BraberenIP.config");
+            System.IO.File.WriteAllText(sConfig, System.IO.File.ReadAllText(sConfig).Replace("AllowUsageAsVendorSystem=\"true\"", ""));
+            LoginState eState;
+            m_oAppObject = Program.SignIn(new clsApplicationConfiguration(null), "demo", "s3cret", out eState);
+            m_oForm = new Form1(m_oAppObject, Program.LoadProgrammingPoints(m_oAppObject.AppConfig));
+            m_oForm.Show();
+        }
+
+        public void Dispose()
+        {
+            m_oForm.Close();
+            m_oClientFolder.Dispose();
+        }
+
+        clsQuotation SaveQuote(QuoteStatus eStatus, params Guid[] Children)
+        {
+            clsQuotation oQuote = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", Status = eStatus };
+            Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oQuote, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
+            foreach (Guid gChild in Children)
+            {
+                using (DbConnection oConnection = m_oAppObject.LocalDataAccess.GetDBConnection())
+                using (DbCommand oCommand = oConnection.CreateCommand())
+                {
+                    oCommand.CommandText = "INSERT INTO QuotesToQuotes (ParentQuoteID, ChildQuoteID) VALUES (@Parent, @Child)";
+                    oCommand.Parameters.Add(new SQLiteParameter("@Parent", oQuote.QuotationID));
+                    oCommand.Parameters.Add(new SQLiteParameter("@Child", gChild));
+                    oCommand.ExecuteNonQuery();
+                }
+            }
+            return oQuote;
+        }
+
+        /// <summary>Runs the action, answers the message box it shows and returns the box's text.</summary>
+        static string Answer(Action action, DialogResult eAnswer)
+        {
+            string sText = null;
+            Form[] before = Application.OpenForms.Cast<Form>().ToArray();
+            Timer oTimer = new Timer { Interval = 50 };
+            oTimer.Tick += (sender, e) =>
+            {
+                Form oBox = Application.OpenForms.Cast<Form>().FirstOrDefault(f => !before.Contains(f));
+                BindingFlags eFlags = BindingFlags.NonPublic | BindingFlags.Instance;
+                Button oButton = oBox == null ? null : ((Button[])oBox.GetType().GetField("buttons", eFlags).GetValue(oBox) ?? new Button[0]).FirstOrDefault(b => b != null && b.Text.Replace("&", "") == eAnswer.ToString());
+                if (oButton != null)
+                {
+                    oTimer.Stop();
+                    sText = (string)oBox.GetType().GetField("msgbox_text", eFlags).GetValue(oBox);
+                    oButton.PerformClick();
+                }
+            };
+            oTimer.Start();
+            action();
+            oTimer.Dispose();
+            return sText;
+        }
+
+        [Fact]
+        public void DeleteQuoteMarksTheQuoteAndItsAlternatesDeletedOnceTheUserAgrees()
+        {
+            clsQuotation oAlternate = SaveQuote(QuoteStatus.Open);
+            clsQuotation oQuote = SaveQuote(QuoteStatus.Open, oAlternate.QuotationID);
+
+            Assert.Contains("delete this quote", Answer(() => m_oForm.OnDeleteQuote(oQuote.QuotationID), DialogResult.No));
+            Assert.Equal(QuoteStatus.Open, m_oAppObject.LocalDataAccess.GetQuoteLimitedInfo(oQuote.QuotationID, false).Status);
+
+            Answer(() => m_oForm.OnDeleteQuote(oQuote.QuotationID), DialogResult.Yes);
+            foreach (Guid gID in new[] { oQuote.QuotationID, oAlternate.QuotationID })
+            {
+                Assert.Equal(QuoteStatus.eDeleted, m_oAppObject.LocalDataAccess.GetQuoteLimitedInfo(gID, false).Status);
+                Assert.Equal(LocalQuoteDirtyBit.Changed, m_oAppObject.LocalDataAccess.GetQuoteDirtyBit(gID));
+            }
+        }
+
+        [Fact]
+        public void ResetLockUnlocksAQuoteOnTheServerUnlessItIsPending()
+        {
+            Mock<ARemoteDataAccessSQL> oServer = new Mock<ARemoteDataAccessSQL>();
+            m_oAppObject.RemoteDataAccessSQL = oServer.Object;
+            clsQuotation oPending = SaveQuote(QuoteStatus.PendingVerification);
+            clsQuotation oQuote = SaveQuote(QuoteStatus.Open);
+
+            Assert.Equal("This quote is currently PendingVerification and cannot be unlocked.", Answer(() => m_oForm.OnResetQuoteLock(oPending.QuotationID), DialogResult.OK));
+            Assert.Contains("Do you want to unlock this quote?", Answer(() => m_oForm.OnResetQuoteLock(oQuote.QuotationID), DialogResult.No));
+            oServer.Verify(s => s.ForceUnlockQuote(It.IsAny<Guid>(), It.IsAny<bool>()), Times.Never());
+
+            Answer(() => Answer(() => m_oForm.OnResetQuoteLock(oQuote.QuotationID), DialogResult.Yes), DialogResult.OK);
+            oServer.Verify(s => s.ForceUnlockQuote(oQuote.QuotationID, true), Times.Once());
+
+            // The XML is shown only for a quote open in the window.
+            Assert.Equal("XML can only be viewed for a quote that is open.", Answer(() => m_oForm.OnViewQuoteXML(oQuote.QuotationID), DialogResult.OK));
+        }
+    }
+}
