@@ -116,5 +116,54 @@ namespace ParadigmPlus.Tests
             // The XML is shown only for a quote open in the window.
             Assert.Equal("XML can only be viewed for a quote that is open.", Answer(() => m_oForm.OnViewQuoteXML(oQuote.QuotationID), DialogResult.OK));
         }
+
+        /// <summary>Runs the action, which shows a dialog of type T, inspects the dialog and closes it.</summary>
+        static void InDialog<T>(Action action, Action<T> inspect) where T : Form
+        {
+            Exception oFailure = null;
+            bool bShown = false;
+            Timer oTimer = new Timer { Interval = 50 };
+            oTimer.Tick += (sender, e) =>
+            {
+                T oDialog = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
+                if (oDialog != null)
+                {
+                    oTimer.Stop();
+                    bShown = true;
+                    try { inspect(oDialog); }
+                    catch (Exception ex) { oFailure = ex; }
+                    oDialog.Close();
+                }
+            };
+            oTimer.Start();
+            action();
+            oTimer.Dispose();
+            if (oFailure != null)
+                throw oFailure;
+            Assert.True(bShown);
+        }
+
+        [Fact]
+        public void TheToolsMenuShowsTheServersFaxQueueAndSetsTheDefaultView()
+        {
+            Mock<ARemoteDataAccessSQL> oServer = new Mock<ARemoteDataAccessSQL>();
+            m_oAppObject.RemoteDataAccessSQL = oServer.Object;
+            oServer.Setup(s => s.GetFaxQueueForDisplay(Guid.Empty, FaxStatuses.Pending)).Returns(new FaxQueueDataList { new FaxQueueData { FaxNumber = "555-0100", TryCount = 2 } });
+            oServer.Setup(s => s.GetAllBraberenViews(false)).Returns(new BraberenViewDBList { new BraberenViewDB { ViewID = 7, Name = "By client", BraberenViewType = BraberenViewTypes.ProjectGrid } });
+            MenuItem oTools = m_oForm.Menu.MenuItems[0];
+
+            InDialog<FormFaxStatus>(() => oTools.MenuItems[2].PerformClick(), oDialog =>
+            {
+                ListViewItem oFax = oDialog.Controls.OfType<ListView>().Single().Items.Cast<ListViewItem>().Single();
+                Assert.Equal("555-0100", oFax.SubItems[2].Text);
+                Assert.Equal("2", oFax.SubItems[4].Text);
+            });
+            InDialog<ManageBraberenViews>(() => oTools.MenuItems[1].PerformClick(), oDialog =>
+            {
+                oDialog.Controls.OfType<ListView>().Single().Items[0].Selected = true;
+                oDialog.Controls.OfType<FlowLayoutPanel>().Single().Controls.OfType<Button>().Single(b => b.Text == "Set Default").PerformClick();
+            });
+            oServer.Verify(s => s.SetBraberenviewDefaultFlag(7, BraberenViewTypes.ProjectGrid, true), Times.Once());
+        }
     }
 }
