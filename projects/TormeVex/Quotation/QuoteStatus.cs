@@ -28,6 +28,7 @@ namespace TormeVex.Quotation
         TEMPLATE,
         Quote,
         New_quote,
-        Unknown
+        Unknown,
+        Inactive
     }
 }
