@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>The generic PK class library, made when the PK has none.</summary>
-    public class VSAPKLibrary : AVSAPKLibrary
+    public partial class VSAPKLibrary : AVSAPKLibrary
     {
     }
 }

@@ -7,7 +7,7 @@ namespace WeltaRia
     /// A list of windows: the windows of a window set or a rule, a window's sub-units. The rules
     /// read it as the ArrayList it is, and index it as windows (or take them as a sequence of windows).
     /// </summary>
-    public class WindowList : ArrayList, IEnumerable<AWindow>
+    public partial class WindowList : ArrayList, IEnumerable<AWindow>
     {
         public WindowList()
         {

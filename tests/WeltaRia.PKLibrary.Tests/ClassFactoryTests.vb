@@ -32,4 +32,17 @@ Public Class ClassFactoryTests
         Assert.EndsWith("PK9999.*dll", missing.Message)
     End Sub
 
+    <Fact>
+    Public Sub LoadsTheCSharpPricingClassesFromTheirOwnLibraryIDs()
+        Dim factory = NewFactory()
+
+        Dim pricing = factory.GetObject("pklibrary", "1021", "Pricing_JK_2020", 0)
+
+        Assert.Equal("WeltaRia.PKLibrary.Pricing_JK_2020", pricing.GetType().FullName)
+        ' Its custom mull calculator claims no function: the flag keeps what the caller passed.
+        Dim found As Boolean = False
+        Assert.Equal(0.0F, DirectCast(pricing, VSAPKLibrary).CustomMullValue("AnyFunction", Nothing, New Mull, found))
+        Assert.False(found)
+    End Sub
+
 End Class

@@ -1,6 +1,6 @@
 namespace WeltaRia.PKLibrary
 {
-    public class Pricing_JK_2020 : VSAPKLibrary
+    public partial class Pricing_JK_2020 : VSAPKLibrary
     {
         public Pricing_JK_2020()
         {

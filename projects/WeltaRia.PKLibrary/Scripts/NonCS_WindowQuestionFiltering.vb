@@ -49,6 +49,8 @@ Public MustInherit Class NonCS_WindowQuestionFiltering
     End Sub
     Public Overridable Sub WindowQuestionFiltering(ByVal SourceWindow As AWindow)
     End Sub
+    Public Overridable Sub WrappingQuestionFiltering(ByVal SourceWrap As AVSAWrapping)
+    End Sub
     ''' <summary>Evaluates a custom condition of the question filtering rules; a condition the PK does not handle is not met.</summary>
     Protected Overridable Function CustomCondition(ByVal FunctionName As String, ByVal Params As CustomWindowQuestionFilterConditionParam) As Boolean
         Return False
