@@ -3,14 +3,16 @@ using System.Windows.Input;
 
 namespace ObbeLor.ViewModels
 {
-    /// <summary>The dialog's negative button: answers false.</summary>
-    public class FalseCommand : ICommand
+    /// <summary>A dialog button's command: raises the dialog's DialogClick with its answer.</summary>
+    public class DialogAnswerCommand : ICommand
     {
         private readonly WPFWindowDialogViewModel _vm;
+        private readonly bool? _result;
 
-        public FalseCommand(WPFWindowDialogViewModel vm)
+        public DialogAnswerCommand(WPFWindowDialogViewModel vm, bool? result)
         {
             _vm = vm;
+            _result = result;
         }
 
         public bool CanExecute(object parameter)
@@ -26,34 +28,23 @@ namespace ObbeLor.ViewModels
 
         public void Execute(object parameter)
         {
-            _vm.OnDialogClick(new DialogButtonClickEventArgs { Result = false });
+            _vm.OnDialogClick(new DialogButtonClickEventArgs { Result = _result });
+        }
+    }
+
+    /// <summary>The dialog's negative button: answers false.</summary>
+    public class FalseCommand : DialogAnswerCommand
+    {
+        public FalseCommand(WPFWindowDialogViewModel vm) : base(vm, false)
+        {
         }
     }
 
     /// <summary>The dialog's cancel button: answers null.</summary>
-    public class CancelCommand : ICommand
+    public class CancelCommand : DialogAnswerCommand
     {
-        private readonly WPFWindowDialogViewModel _vm;
-
-        public CancelCommand(WPFWindowDialogViewModel vm)
+        public CancelCommand(WPFWindowDialogViewModel vm) : base(vm, null)
         {
-            _vm = vm;
-        }
-
-        public bool CanExecute(object parameter)
-        {
-            return true;
-        }
-
-        public event EventHandler CanExecuteChanged
-        {
-            add { CommandManager.RequerySuggested += value; }
-            remove { CommandManager.RequerySuggested -= value; }
-        }
-
-        public void Execute(object parameter)
-        {
-            _vm.OnDialogClick(new DialogButtonClickEventArgs { Result = null });
         }
     }
 }
