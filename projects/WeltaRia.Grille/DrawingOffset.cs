@@ -99,124 +99,36 @@ namespace WeltaRia
         /// copies, so editing a result changes the source entries. Capacity is copied from the
         /// source list to avoid regrowth. An empty result is an empty list, never null.
         /// </summary>
+        private DrawingOffsetList Where(Predicate<DrawingOffset> match)
+        {
+            DrawingOffsetList oRet = new DrawingOffsetList(this.Capacity);
+            oRet.AddRange(FindAll(match));
+            return oRet;
+        }
+
         public DrawingOffsetList SubSet(int OffsetTypeID)
         {
-            //Create return value
-            DrawingOffsetList oRet = new DrawingOffsetList(this.Capacity);
-
-            foreach (DrawingOffset oDrawOffset in this)
-            {
-                if (oDrawOffset.OffsetTypeID == OffsetTypeID)
-                {
-                    oRet.Add(oDrawOffset);
-                }
-            }
-
-            return oRet;
+            return Where(o => o.OffsetTypeID == OffsetTypeID);
         }
 
+        // Backend names are matched case-insensitively and ordinally. An offset with a null
+        // backend name throws here.
         public DrawingOffsetList SubSet(string OffsetBackendName)
         {
-            //Create return value
-            DrawingOffsetList oRet = new DrawingOffsetList(this.Capacity);
-
-            foreach (DrawingOffset oDrawOffset in this)
-            {
-                // Backend names are matched case-insensitively and ordinally. An offset with a
-                // null backend name throws here.
-                if (oDrawOffset.OffsetBackendName.Equals(OffsetBackendName, StringComparison.OrdinalIgnoreCase))
-                {
-                    oRet.Add(oDrawOffset);
-                }
-            }
-
-            return oRet;
+            return Where(o => o.OffsetBackendName.Equals(OffsetBackendName, StringComparison.OrdinalIgnoreCase));
         }
 
+        // All five keys must match exactly. NotSpecified and NotSet are compared as ordinary
+        // values, not as wildcards.
         public DrawingOffsetList SubSet(int SeriesID,
             ProductTypes PType, WindowTypes Shape, ProductTypes BasePType, ProductConfigurations PConf)
         {
-            //Create return value
-            DrawingOffsetList oRet = new DrawingOffsetList(this.Capacity);
-
-            foreach (DrawingOffset oDrawOffset in this)
-            {
-                // All five keys must match exactly. NotSpecified and NotSet are compared as
-                // ordinary values, not as wildcards.
-                if (oDrawOffset.SeriesID == SeriesID && oDrawOffset.ProductType == PType
-                    && oDrawOffset.Shape == Shape && oDrawOffset.ProductConfiguration == PConf
-                    && oDrawOffset.BaseProductType == BasePType)
-                {
-                    oRet.Add(oDrawOffset);
-                }
-            }
-
-            return oRet;
+            return Where(o => IsExactMatch(o, SeriesID, PType, Shape, BasePType, PConf));
         }
 
         public DrawingOffsetList SubSetBySeries(int SeriesID)
         {
-            //Create return value
-            DrawingOffsetList oRet = new DrawingOffsetList(this.Capacity);
-
-            foreach (DrawingOffset oDrawOffset in this)
-            {
-                if (oDrawOffset.SeriesID == SeriesID)
-                {
-                    oRet.Add(oDrawOffset);
-                }
-            }
-
-            return oRet;
-        }
-
-        public DrawingOffsetList SubSetByProductType(ProductTypes PType, ProductTypes BasePType)
-        {
-            //Create return value
-            DrawingOffsetList oRet = new DrawingOffsetList(this.Capacity);
-
-            foreach (DrawingOffset oDrawOffset in this)
-            {
-                // Both product type and base product type must match.
-                if (oDrawOffset.ProductType == PType && oDrawOffset.BaseProductType == BasePType)
-                {
-                    oRet.Add(oDrawOffset);
-                }
-            }
-
-            return oRet;
-        }
-
-        public DrawingOffsetList SubSetByShape(WindowTypes Shape)
-        {
-            //Create return value
-            DrawingOffsetList oRet = new DrawingOffsetList(this.Capacity);
-
-            foreach (DrawingOffset oDrawOffset in this)
-            {
-                if (oDrawOffset.Shape == Shape)
-                {
-                    oRet.Add(oDrawOffset);
-                }
-            }
-
-            return oRet;
-        }
-
-        public DrawingOffsetList SubSetByConfiguration(ProductConfigurations PConf)
-        {
-            //Create return value
-            DrawingOffsetList oRet = new DrawingOffsetList(this.Capacity);
-
-            foreach (DrawingOffset oDrawOffset in this)
-            {
-                if (oDrawOffset.ProductConfiguration == PConf)
-                {
-                    oRet.Add(oDrawOffset);
-                }
-            }
-
-            return oRet;
+            return Where(o => o.SeriesID == SeriesID);
         }
 
         /// <summary>
@@ -225,15 +137,7 @@ namespace WeltaRia
         /// </summary>
         public DrawingOffset FirstMatch(string OffsetBackendName)
         {
-            foreach (DrawingOffset oOp in this)
-            {
-                if (oOp.OffsetBackendName.Equals(OffsetBackendName, StringComparison.OrdinalIgnoreCase))
-                {
-                    return oOp;
-                }
-            }
-
-            return null;
+            return Find(o => o.OffsetBackendName.Equals(OffsetBackendName, StringComparison.OrdinalIgnoreCase));
         }
 
         /// <summary>
@@ -243,16 +147,14 @@ namespace WeltaRia
         public DrawingOffset FirstMatchExact(int SeriesID,
             ProductTypes PType, WindowTypes Shape, ProductTypes BasePType, ProductConfigurations PConf)
         {
-            foreach (DrawingOffset oOp in this)
-            {
-                if (oOp.SeriesID == SeriesID && oOp.ProductType == PType && oOp.Shape == Shape
-                    && oOp.ProductConfiguration == PConf && oOp.BaseProductType == BasePType)
-                {
-                    return oOp;
-                }
-            }
+            return Find(o => IsExactMatch(o, SeriesID, PType, Shape, BasePType, PConf));
+        }
 
-            return null;
+        private static bool IsExactMatch(DrawingOffset o, int SeriesID,
+            ProductTypes PType, WindowTypes Shape, ProductTypes BasePType, ProductConfigurations PConf)
+        {
+            return o.SeriesID == SeriesID && o.ProductType == PType && o.Shape == Shape
+                && o.ProductConfiguration == PConf && o.BaseProductType == BasePType;
         }
     }
 }
