@@ -28,10 +28,7 @@ namespace FENMERO.UnitConfigurationDataAccess.Tests
         [Fact]
         public void UnitConfiguration_ComesOverTcpAndIsFixedForTheLine()
         {
-            var listener = new TcpListener(IPAddress.Loopback, 0);
-            listener.Start();
-            int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-            listener.Stop();
+            int port = SoapService.FreePort();
             var channel = new TcpChannel(new Hashtable { ["port"] = port, ["bindTo"] = "127.0.0.1" }, null, null);
             ChannelServices.RegisterChannel(channel, false);
             try

@@ -47,7 +47,7 @@ namespace ResourceScheduling.Tests
 
         private List<string> Accept(Func<Form, DialogResult> answer = null)
         {
-            return Ui.Run(() => Get<Button>("btnAccept").PerformClick(), answer ?? (f => DialogResult.OK));
+            return MessageBoxCloser.Answer(() => Get<Button>("btnAccept").PerformClick(), answer ?? (f => DialogResult.OK));
         }
 
         private AppointmentObject Booked(DateTime start, QuoteInformation quote = null)
@@ -167,7 +167,7 @@ namespace ResourceScheduling.Tests
             lines.CurrentCell = lines.Rows[1].Cells["Description"];
 
             List<decimal> shown = null;
-            Ui.Run(() => Get<ToolStripButton>("tsbtnInstallationCharges").PerformClick(), f =>
+            MessageBoxCloser.Answer(() => Get<ToolStripButton>("tsbtnInstallationCharges").PerformClick(), f =>
             {
                 shown = ((DataGridView)f.Controls["dgvCharges"]).Rows.Cast<DataGridViewRow>().Select(r => (decimal)r.Cells["Charge"].Value).ToList();
                 return DialogResult.Cancel;
@@ -268,7 +268,7 @@ namespace ResourceScheduling.Tests
             Open(Booked(Tomorrow.AddHours(9), Quote()), new ResourceSchedulingConfiguration(), quotes: quotes);
 
             List<string> listed = null;
-            Ui.Run(() => Get<Button>("btnAttachments").PerformClick(), f =>
+            MessageBoxCloser.Answer(() => Get<Button>("btnAttachments").PerformClick(), f =>
             {
                 listed = ((ListBox)f.Controls["lstAttachments"]).Items.Cast<string>().ToList();
                 return DialogResult.Cancel;

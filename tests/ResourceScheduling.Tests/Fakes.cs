@@ -94,39 +94,6 @@ namespace ResourceScheduling.Tests
 
     internal static class Ui
     {
-        /// <summary>
-        /// Runs act and closes each modal dialog it opens with the result that answer gives; returns
-        /// what each dialog said (a message box's text, else its title).
-        /// </summary>
-        public static List<string> Run(Action act, Func<Form, DialogResult> answer)
-        {
-            List<string> seen = new List<string>();
-            HashSet<Form> handled = new HashSet<Form>();
-            Timer timer = new Timer { Interval = 20 };
-            timer.Tick += (s, e) =>
-            {
-                foreach (Form form in Application.OpenForms.Cast<Form>().ToList())
-                {
-                    if (form.Modal && form.Visible && handled.Add(form))
-                    {
-                        FieldInfo text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
-                        seen.Add(text != null ? (string)text.GetValue(form) : form.Text);
-                        form.DialogResult = answer(form);
-                    }
-                }
-            };
-            timer.Start();
-            try
-            {
-                act();
-            }
-            finally
-            {
-                timer.Dispose();
-            }
-            return seen;
-        }
-
         public static T Get<T>(object owner, string name)
         {
             return (T)owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);

@@ -20,10 +20,7 @@ namespace ZALDETIA.SchedulerNET.Tests
 
         public StartTests()
         {
-            TcpListener free = new TcpListener(IPAddress.Loopback, 0);
-            free.Start();
-            int port = ((IPEndPoint)free.LocalEndpoint).Port;
-            free.Stop();
+            int port = SoapService.FreePort();
             Directory.CreateDirectory(m_sFolder);
             Directory.CreateDirectory(m_sData);
             File.WriteAllText(Path.Combine(m_sData, "Users.xml"), "<Users><User Name=\"planner\" Password=\"secret\" ID=\"" + Guid.NewGuid() + "\" /></Users>");

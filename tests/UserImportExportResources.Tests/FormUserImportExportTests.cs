@@ -58,7 +58,7 @@ namespace UserImportExportResources.Tests
         private List<string> Open()
         {
             form = new formUserImportExport(null, App());
-            return Run(() => form.Show(), f => DialogResult.OK);
+            return MessageBoxCloser.Answer(() => form.Show(), f => DialogResult.OK);
         }
 
         private T Get<T>(string name)
@@ -70,7 +70,7 @@ namespace UserImportExportResources.Tests
         private List<string> Import(string file)
         {
             Get<OpenFileDialog>("openFileDialog1").FileName = file;
-            return Run(() => Get<Button>("butImport").PerformClick(), Accept).Skip(1).ToList();
+            return MessageBoxCloser.Answer(() => Get<Button>("butImport").PerformClick(), Accept).Skip(1).ToList();
         }
 
         /// <summary>Answers a dialog with its accept button, as the user's OK or Open does.</summary>
@@ -78,34 +78,6 @@ namespace UserImportExportResources.Tests
         {
             (dialog.AcceptButton as Button)?.PerformClick();
             return DialogResult.OK;
-        }
-
-        /// <summary>
-        /// Runs act and closes each modal dialog it opens with the result that answer gives; returns
-        /// what each dialog said (a message box's text, else its title).
-        /// </summary>
-        private static List<string> Run(Action act, Func<Form, DialogResult> answer)
-        {
-            List<string> seen = new List<string>();
-            HashSet<Form> handled = new HashSet<Form>();
-            using (Timer timer = new Timer { Interval = 20 })
-            {
-                timer.Tick += (s, e) =>
-                {
-                    foreach (Form dialog in Application.OpenForms.Cast<Form>().ToList())
-                    {
-                        if (dialog.Modal && dialog.Visible && handled.Add(dialog))
-                        {
-                            FieldInfo text = dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
-                            seen.Add(text != null ? (string)text.GetValue(dialog) : dialog.Text);
-                            dialog.DialogResult = answer(dialog);
-                        }
-                    }
-                };
-                timer.Start();
-                act();
-            }
-            return seen;
         }
 
         [Fact]

@@ -32,10 +32,7 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
 
         public ProgramTests()
         {
-            TcpListener free = new TcpListener(IPAddress.Loopback, 0);
-            free.Start();
-            int port = ((IPEndPoint)free.LocalEndpoint).Port;
-            free.Stop();
+            int port = SoapService.FreePort();
             Directory.CreateDirectory(Path.Combine(m_sData, "Braberen"));
             Directory.CreateDirectory(Path.Combine(m_sData, "Quotes"));
             m_oServer = new BaseCampWebServices.Program(m_sData).Start("http://127.0.0.1:" + port + "/");
