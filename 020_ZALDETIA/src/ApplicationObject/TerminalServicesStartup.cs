@@ -243,7 +243,6 @@ namespace ZALDETIA.ApplicationObject
             foreach (Process localProcess in processes)
             {
                 string path = null;
-                {
                     try
                     {                        
                         // Reading MainModule can throw for processes in other sessions or at a
@@ -270,7 +269,6 @@ namespace ZALDETIA.ApplicationObject
                             }
                         }
                     }                    
-                }
             }
             return returnList;
         }
