@@ -14,7 +14,7 @@ using Core = WeltaRia.Core;
 
 namespace WeltaRia.GrillePattern
 {
-	public class GP12 : clsGrillePattern
+	public partial class GP12 : clsGrillePattern
 	{
 		public struct SolidHubSettings
 		{
@@ -523,7 +523,7 @@ namespace WeltaRia.GrillePattern
 
 			// This walks every pane in the pattern's glass list, not only oGlass, so one call
 			// marks the lite-count questions on all panes.
-			foreach (Glass g in (ArrayList)glass)
+			foreach (Glass g in glass)
 			{
 				// The prefix is added only when DisplayName does not already contain it, so
 				// repeated calls never stack it.

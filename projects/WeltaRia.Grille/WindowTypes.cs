@@ -795,6 +795,9 @@ namespace WeltaRia
         TriRightCircle,
         TriRightSquare,
         Tudor,
-        Undefined
+        Undefined,
+        wtPrairie,
+        wtRadial,
+        wtRadialPrairie
     }
 }

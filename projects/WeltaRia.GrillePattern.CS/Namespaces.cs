@@ -1,0 +1,10 @@
+// Namespaces that GP12's pieces import and that no built project declares: nothing in these files
+// is taken from them, so they stand empty, as the using lines need.
+namespace ZALDETIA.Language { }
+namespace ZALDETIA.GrillePatternPlugin { }
+namespace ZALDETIA.Ambler.Core { }
+namespace WeltaRia.BusinessLogic { }
+namespace WeltaRia.Interface.QTS { }
+namespace WeltaRia.ParaObjectCollection { }
+namespace WeltaRia.WindowFormObjects { }
+namespace WeltaRia.Core { }
