@@ -234,7 +234,9 @@ namespace ZALDETIA.SchedulerNET
         // This enum is used to define locationtype of Location record.
         Both = 0,
         Manufacturing = 1,
-        Inventory = 2
+        Inventory = 2,
+        UseForProduction = Manufacturing,
+        Maintenance = 3
     }
 
     /// <summary>
@@ -368,6 +370,7 @@ namespace ZALDETIA.SchedulerNET
         ScanReworkOrder = 18,
         ScanItemMaster = 19,
         InventoryForecasting = 20,
+        BarCodingInvAdjustment = ScanAdjustInventory,
     }
 
     public enum ScheduleControlSource

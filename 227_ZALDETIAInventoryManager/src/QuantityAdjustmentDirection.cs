@@ -5,7 +5,7 @@ namespace ZALDETIA.InventoryManager
     /// </summary>
     public enum QuantityAdjustmentDirection
     {
-        Increase,
-        Decrease
+        Add,
+        Subtract
     }
 }

@@ -40,6 +40,8 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Purchasing", "Landed Cost Templates", () => { FormLandedCostTemplates form = new FormLandedCostTemplates(); form.Initialize(m_oDataAccess, m_oAppObject, Icon); return form; });
             AddScreen("Purchasing", "Vendor Discount Templates", () => { FormVendorDiscountTemplates form = new FormVendorDiscountTemplates(); form.Initialize(m_oDataAccess, Icon); return form; });
             AddScreen("Bar Coding", "Receive Parts", () => { FormReceiveParts form = new FormReceiveParts(); form.Initialize(m_oDataAccess, m_oConfig); return form; });
+            AddScreen("Bar Coding", "Inventory Adjustment", () => { FormScanInventoryAdjustment form = new FormScanInventoryAdjustment(); if (form.Initialize(m_oDataAccess)) return form; form.Dispose(); return null; });
+            AddScreen("Bar Coding", "Inventory Count", () => new FormScanInventoryCount(m_oDataAccess, m_oAppObject));
         }
 
         /// <summary>The entries, as "area/screen".</summary>
@@ -67,7 +69,7 @@ namespace ZALDETIA.SchedulerNET
             area.DropDownItems.Add(Name, null, (sender, e) => OpenScreen(key));
         }
 
-        /// <summary>Makes and initializes the screen of an entry and shows it; returns it.</summary>
+        /// <summary>Makes and initializes the screen of an entry and shows it; returns it (null when its Initialize refused to open it).</summary>
         public Control OpenScreen(string Key)
         {
             Control screen;
@@ -81,6 +83,8 @@ namespace ZALDETIA.SchedulerNET
                 Cursor = Cursors.Default;
             }
             Form form = screen as Form;
+            if (screen == null)
+                return null;
             if (form != null)
             {
                 form.Show(this);

@@ -112,6 +112,85 @@ namespace ZALDETIA.SchedulerNET.Tests
         {
             return Table("WorkOrderNumber", "QuoteNumber", "DateScanned", "HasErrors", "IndexKey", "LockID", "NumberOfAttempts");
         }
+
+        public List<InventoryManager.InventoryItem> Items = new List<InventoryManager.InventoryItem>();
+
+        public override InventoryManager.InventoryItem GetInventoryItemByCode(string Code)
+        {
+            return Items.SingleOrDefault(i => i.Code == Code);
+        }
+
+        public override List<InventoryManager.VarianceType> GetAllReason()
+        {
+            return new List<InventoryManager.VarianceType> { new InventoryManager.VarianceType { VarianceTypeID = 5, VarianceName = "Damaged" } };
+        }
+
+        public override InventoryManager.BranchList GetAllLocation(bool ParentBranch, LocationType Type)
+        {
+            return new InventoryManager.BranchList { new InventoryManager.Branch { BranchID = 2, BranchName = "Main" } };
+        }
+
+        public override void AdjustInventory(double AdjustBy, InventoryManager.QuantityAdjustType AdjustType, InventoryManager.ItemLocation Location, bool IsLotControlled, int LotID,
+            bool AdjustScrap, DateTime StartDate, string ReasonName, int ReasonID, InventoryManager.UpdateSubLocationInfo SubLocationInfo)
+        {
+            Writes.Add("adjust " + Location.ItemMasterID + "@" + Location.BranchID + " " + AdjustType + " by " + AdjustBy + " (" + ReasonName + ")");
+        }
+
+        public DataTable CountParts = Table("InventoryCountPartID", "ItemMasterID", "PartCode", "Description", "UnitDrawing", "UsesTags", "PartCount", "DisplayUnitOfMeasureID");
+
+        public override DataTable GetBranchesWithLocationType(LocationType Type)
+        {
+            DataTable locations = new DataTable();
+            locations.Columns.Add("BranchID", typeof(int));
+            locations.Columns.Add("Name");
+            locations.Rows.Add(2, "Main");
+            return locations;
+        }
+
+        public override DataTable GetInventoryCounts(bool IncludeClosed, bool IncludeConfirmed)
+        {
+            DataTable counts = new DataTable();
+            counts.Columns.Add("InventoryCountID", typeof(int));
+            counts.Columns.Add("Name");
+            counts.Rows.Add(9, "Year end");
+            return counts;
+        }
+
+        public override DataTable GetInventoryCountPartsByPartCodeAndLocation(int InventoryCountID, string PartCode, int LocationID)
+        {
+            DataTable parts = CountParts.Clone();
+            foreach (DataRow part in CountParts.Select("PartCode = '" + PartCode + "'"))
+                parts.ImportRow(part);
+            return parts.Rows.Count == 0 ? null : parts;
+        }
+
+        public override bool HasAnyInventoryInSubLocation(int ItemMasterID, int BranchID)
+        {
+            return false;
+        }
+
+        public override bool InventoryCountPartUsesTags(int InventoryCountPartID, bool MasterTag)
+        {
+            return false;
+        }
+
+        public override DataTable GetUomInformationForItem(int ItemMasterID)
+        {
+            DataTable units = new DataTable();
+            units.Columns.Add("UnitID", typeof(int));
+            units.Columns.Add("UnitName");
+            units.Columns.Add("ConversionFactor", typeof(decimal));
+            units.Columns.Add("ItemMasterID", typeof(int));
+            units.Rows.Add(1, "Each", 1m, ItemMasterID);
+            units.Rows.Add(12, "Dozen", 12m, ItemMasterID);
+            return units;
+        }
+
+        public override void SaveInventoryCountPartsEntriesFromScan(DataTable Parts, int InventoryCountID)
+        {
+            foreach (DataRow part in Parts.Rows)
+                Writes.Add("count " + InventoryCountID + " part " + part["InventoryCountPartID"] + ": " + part["PartCount"] + " in unit " + part["DisplayUnitOfMeasureID"]);
+        }
     }
 
     /// <summary>The main window's screens, each made and set up through its own Initialize, on data handed in.</summary>
@@ -220,6 +299,53 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal("WO-1001", workOrder.Cells["colWorkOrder"].Value);
                 Assert.Equal("Yes", workOrder.Cells["colChildAssm"].Value);
             }
+        }
+
+        private static void Scan(Control form, string code)
+        {
+            TextBox scanner = Find<TextBox>(form, "txtInput");
+            foreach (char c in code + "\r")
+                typeof(Control).GetMethod("OnKeyPress", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(scanner, new object[] { new KeyPressEventArgs(c) });
+        }
+
+        [Fact]
+        public void AnInventoryAdjustmentScanTakesTheScannedQuantityOffThePartAtTheLocationAndRefusesAnUnknownPart()
+        {
+            InventoryManager.InventoryItem glass = new InventoryManager.InventoryItem { ItemID = 31, Code = "GL-100", Description = "Clear glass",
+                ItemLocations = new InventoryManager.ItemLocationList { new InventoryManager.ItemLocation { ItemMasterID = 31, BranchID = 2, Branch = "Main", QuantityOnHand = 10 } } };
+            m_oData.Items.Add(glass);
+
+            using (Form adjustment = (Form)m_oWindow.OpenScreen("Bar Coding/Inventory Adjustment"))
+            {
+                Find<ComboBox>(adjustment, "cboLocation").SelectedIndex = 1;
+                Find<ComboBox>(adjustment, "cboDirection").SelectedItem = InventoryManager.QuantityAdjustmentDirection.Subtract;
+                Scan(adjustment, "GL-100|4");
+                Assert.Equal(new[] { "adjust 31@2 OnHandQuantity by -4 (Damaged)" }, m_oData.Writes);
+
+                Scan(adjustment, "GL-999");
+                Assert.Equal("Part GL-999 could not be found.", Find<Label>(adjustment, "lblScanStatus").Text);
+                Assert.Single(m_oData.Writes);
+            }
+        }
+
+        [Fact]
+        public void AnInventoryCountScanShowsThePartsCountInItsDisplayUnitAndSavesItToTheCount()
+        {
+            m_oData.CountParts.Rows.Add(40, 31, "GL-100", "Clear glass", null, false, 24, 12);
+
+            using (Form count = (Form)m_oWindow.OpenScreen("Bar Coding/Inventory Count"))
+            {
+                Scan(count, "GL-100");
+                Assert.Equal("2", Find<DataGridView>(count, "dgvParts").Rows[0].Cells["colCount"].Value.ToString());
+
+                Scan(count, "GL-555");
+                Assert.Equal("The part and location were not found for this count.", Find<Label>(count, "lblScanStatus").Text);
+
+                Scan(count, "GL-100");
+                Find<ToolStrip>(count, "tsParts").Items["tsbtnConfirmCount"].PerformClick();
+            }
+
+            Assert.Equal(new[] { "count 9 part 40: 2 in unit 12" }, m_oData.Writes);
         }
 
         [Fact]

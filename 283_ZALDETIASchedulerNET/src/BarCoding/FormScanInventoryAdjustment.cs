@@ -11,6 +11,7 @@ using ZALDETIA.SchedulerNET.Properties;
 
 namespace ZALDETIA.SchedulerNET.BarCoding
 {
+    using Branch = ZALDETIA.InventoryManager.Branch;
     public class FormScanInventoryAdjustment : System.Windows.Forms.Form
     {
         private const string HELP_FILE_NAME = "CalnoVio.chm";

@@ -784,7 +784,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 
         private void InitializeComponent()
         {
-            this.components = new Container();
+            this.components = new System.ComponentModel.Container();
             ComponentResourceManager resources = new ComponentResourceManager(typeof(FormScanInventoryCount));
             this.lblCount = new Label();
             this.cboCount = new ComboBox();

@@ -84,3 +84,11 @@ namespace ZALDETIA.SchedulerNET
         }
     }
 }
+
+namespace ZALDETIA.SchedulerNET.BarCoding
+{
+    /// <summary>The scan forms name the status control in this namespace too; it is the same control.</summary>
+    public class ScanStatusControl : ZALDETIA.SchedulerNET.ScanStatusControl
+    {
+    }
+}

@@ -1,7 +1,9 @@
+using System.Collections.Generic;
+
 namespace ZALDETIA.InventoryManager
 {
     /// <summary>The sub-location an inventory adjustment moves quantity in or out of (none when null),
-    /// with the quantity change of that sub-location.</summary>
+    /// and the quantity each sub-location changed by, recorded by the adjustment so that it can be undone.</summary>
     public class UpdateSubLocationInfo
     {
         public UpdateSubLocationInfo(int? SubLocationID)
@@ -11,6 +13,7 @@ namespace ZALDETIA.InventoryManager
 
         public int? SubLocationID { get; set; }
 
-        public double SubLocationQuantityDelta { get; set; }
+        /// <summary>Sub-location ID to its quantity change.</summary>
+        public Dictionary<int, double> SubLocationQuantityDeltas { get; set; }
     }
 }

@@ -9,6 +9,8 @@ namespace ZALDETIA.SchedulerNET
         None = 0,
         SoftStop = 1,
         HardStop = 2,
+        NoAlert = None,
+        BlockOperation = HardStop,
     }
 
 	public enum ScanAssemblyToShipmentLoadChildDefaultValues : int
