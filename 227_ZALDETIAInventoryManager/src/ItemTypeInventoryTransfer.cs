@@ -9,6 +9,8 @@ namespace ZALDETIA.InventoryManager
         WorkOrder,  //1
         Assembly,  //2
         Container,  //3
-        Workorder = WorkOrder
+        Workorder = WorkOrder,
+        ctCONTAINER = Container,
+        TransferContainer = Container
     }
 }

@@ -186,6 +186,69 @@ namespace ZALDETIA.SchedulerNET.Tests
             return units;
         }
 
+        public Dictionary<int, InventoryManager.ContainerWithQuantity> Containers = new Dictionary<int, InventoryManager.ContainerWithQuantity>();
+        public Dictionary<int, double> ContainerOwnQuantity = new Dictionary<int, double>();
+
+        public void AddContainer(int ID, string Code, int Location, int Parent, double Quantity)
+        {
+            Containers.Add(ID, new InventoryManager.ContainerWithQuantity { ContainerID = ID, ContainerCode = Code, LocationID = Location, ParentContainerID = Parent, IsActive = true });
+            ContainerOwnQuantity.Add(ID, Quantity);
+        }
+
+        public override InventoryManager.Container GetContainerByCode(string ContainerCode)
+        {
+            return Containers.Values.Where(c => c.ContainerCode == ContainerCode).Select(c => (InventoryManager.Container)c.Clone()).SingleOrDefault();
+        }
+
+        public override int GetLocationOrContainer(string Name, bool IsLocation, bool IncludeInactive)
+        {
+            return Containers.Values.Where(c => c.ContainerCode == Name).Select(c => c.ContainerID).SingleOrDefault();
+        }
+
+        public override InventoryManager.ContainerWithQuantity GetContainer(int ContainerID, bool CalculateTotalQuantityOnHand)
+        {
+            if (!Containers.ContainsKey(ContainerID))
+                return null;
+            InventoryManager.ContainerWithQuantity container = (InventoryManager.ContainerWithQuantity)Containers[ContainerID].Clone();
+            container.TotalQtyOnHandOfContainer = CalculateTotalQuantityOnHand ? GetTotalQuantityOnHandOfContainer(ContainerID) : 0;
+            return container;
+        }
+
+        public override double GetTotalQuantityOnHandOfContainer(int ContainerID)
+        {
+            return ContainerOwnQuantity[ContainerID] + Containers.Values.Where(c => c.ParentContainerID == ContainerID).Sum(c => GetTotalQuantityOnHandOfContainer(c.ContainerID));
+        }
+
+        public override void SaveContainer(InventoryManager.Container Container)
+        {
+            Containers[Container.ContainerID].ParentContainerID = Container.ParentContainerID;
+            Containers[Container.ContainerID].LocationID = Container.LocationID;
+        }
+
+        public override void UpdateContainerItemID(int PreviousParentContainerID, int ContainerID, string ContainerCode, int ParentContainerID)
+        {
+        }
+
+        public override InventoryManager.Branch GetParentBranchByName(string BranchName, bool IsLocation)
+        {
+            return BranchName == "East" ? new InventoryManager.Branch { BranchID = 3, BranchName = "East" } : null;
+        }
+
+        public override List<InventoryManager.ItemContainer> GetAllItemsForContainer(int ContainerID)
+        {
+            return new List<InventoryManager.ItemContainer>();
+        }
+
+        public override DateTime GetDateAndTime()
+        {
+            return DateTime.Now;
+        }
+
+        public override void SaveContainerTransaction(InventoryManager.ContainerTransaction Transaction)
+        {
+            Writes.Add(Transaction.Title + ": " + Transaction.ContainerID + " " + Transaction.PrevOnHandQuantity + "->" + Transaction.OnHandQuantity);
+        }
+
         public override void SaveInventoryCountPartsEntriesFromScan(DataTable Parts, int InventoryCountID)
         {
             foreach (DataRow part in Parts.Rows)
@@ -346,6 +409,48 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
 
             Assert.Equal(new[] { "count 9 part 40: 2 in unit 12" }, m_oData.Writes);
+        }
+
+        [Fact]
+        public void AContainerScannedOntoANewParentMovesThereAndRecordsTheQuantitiesOfBothParentsAndOneOfItsOwnChildrenIsRefused()
+        {
+            m_oData.AddContainer(10, "PAL1", 2, 0, 5);
+            m_oData.AddContainer(1, "BOX1", 2, 10, 7);
+            m_oData.AddContainer(20, "CART", 3, 0, 0);
+
+            using (Form parent = (Form)m_oWindow.OpenScreen("Bar Coding/Parent Container"))
+            {
+                Scan(parent, "BOX1");
+                Scan(parent, "CART");
+                Assert.Equal(20, m_oData.Containers[1].ParentContainerID);
+                Assert.Equal(3, m_oData.Containers[1].LocationID);
+                Assert.Equal(new[] { "Parent Container and Branch Transfer (Scan): 1 0->0", "Parent Container and Branch Transfer (Scan) (BOX1 - Out): 10 12->5",
+                    "Parent Container and Branch Transfer (Scan) (BOX1 - In): 20 0->7" }, m_oData.Writes);
+
+                Scan(parent, "CART");
+                Scan(parent, "BOX1");
+                Assert.Equal("New parent container is a child of CART. Please input another parent container.", Find<Label>(parent, "lblScanStatus").Text);
+                Assert.Equal(0, m_oData.Containers[20].ParentContainerID);
+            }
+        }
+
+        [Fact]
+        public void AContainerScannedToAnotherBranchLeavesItsParentThereAndAnUnknownBranchIsRefused()
+        {
+            m_oData.AddContainer(10, "PAL1", 2, 0, 5);
+            m_oData.AddContainer(1, "BOX1", 2, 10, 7);
+
+            using (Form branch = (Form)m_oWindow.OpenScreen("Bar Coding/Container Branch"))
+            {
+                Scan(branch, "BOX1");
+                Scan(branch, "North");
+                Assert.Equal("Branch name North does not exist", Find<Label>(branch, "lblScanStatus").Text);
+
+                Scan(branch, "East");
+                Assert.Equal(3, m_oData.Containers[1].LocationID);
+                Assert.Equal(0, m_oData.Containers[1].ParentContainerID);
+                Assert.Equal(new[] { "Branch Transfer (Scan): 1 0->0", "Branch Transfer (Scan) (BOX1 - Out): 10 12->5" }, m_oData.Writes);
+            }
         }
 
         [Fact]

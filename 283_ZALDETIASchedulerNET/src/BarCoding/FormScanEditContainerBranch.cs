@@ -10,6 +10,7 @@ using ZALDETIA.SchedulerNET;
 
 namespace ZALDETIA.SchedulerNET.BarCoding
 {
+    using Branch = ZALDETIA.InventoryManager.Branch;
     /// <summary>
     /// Summary description for FormScanEditContainerBranch.
     /// </summary>
