@@ -236,7 +236,8 @@ namespace ZALDETIA.SchedulerNET
         Manufacturing = 1,
         Inventory = 2,
         UseForProduction = Manufacturing,
-        Maintenance = 3
+        Maintenance = 3,
+        _Destination = 4
     }
 
     /// <summary>
@@ -371,6 +372,7 @@ namespace ZALDETIA.SchedulerNET
         ScanItemMaster = 19,
         InventoryForecasting = 20,
         BarCodingInvAdjustment = ScanAdjustInventory,
+        InventoryRequest = ScanInventoryRequest,
     }
 
     public enum ScheduleControlSource

@@ -42,6 +42,7 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Bar Coding", "Receive Parts", () => { FormReceiveParts form = new FormReceiveParts(); form.Initialize(m_oDataAccess, m_oConfig); return form; });
             AddScreen("Bar Coding", "Inventory Adjustment", () => { FormScanInventoryAdjustment form = new FormScanInventoryAdjustment(); if (form.Initialize(m_oDataAccess)) return form; form.Dispose(); return null; });
             AddScreen("Bar Coding", "Inventory Count", () => new FormScanInventoryCount(m_oDataAccess, m_oAppObject));
+            AddScreen("Bar Coding", "Inventory Request", () => new FormInventoryRequest(m_oDataAccess));
             AddScreen("Bar Coding", "Container Branch", () => { FormScanEditContainerBranch form = new FormScanEditContainerBranch(); form.Initialize(m_oConfig, m_oAppObject, m_oDataAccess); return form; });
             AddScreen("Bar Coding", "Parent Container", () => { FormScanParentContainer form = new FormScanParentContainer(); form.Initialize(m_oConfig, m_oAppObject, m_oDataAccess); return form; });
         }

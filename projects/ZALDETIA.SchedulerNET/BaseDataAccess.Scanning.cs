@@ -100,5 +100,35 @@ namespace ZALDETIA.SchedulerNET
                 Execute("SaveInventoryCountPartEntryFromScan", "@InventoryCountID", InventoryCountID, "@InventoryCountPartID", part["InventoryCountPartID"],
                     "@PartCount", part["PartCount"], "@UnitOfMeasureID", part["DisplayUnitOfMeasureID"], "@SubLocationID", part.Table.Columns.Contains("SubLocationID") ? part["SubLocationID"] : null);
         }
+
+        /// <summary>
+        /// Asks for the quantity (in the unit of measure) of the part at the destination location
+        /// (and sub-location): the server makes an internal requisition or an inventory transfer
+        /// request. Null, with the server's reason in Message, when it made neither.
+        /// </summary>
+        public virtual BarCoding.InventoryRequestStackInfo ScanInventoryRequest(string PartCode, double Quantity, int UnitOfMeasureID, int DestinationLocationID,
+            int? SubLocationID, bool IsUrgent, ref string Message)
+        {
+            DataTable result = Query("ScanInventoryRequest", "@PartCode", PartCode, "@Quantity", Quantity, "@UnitOfMeasureID", UnitOfMeasureID,
+                "@DestinationLocationID", DestinationLocationID, "@SubLocationID", SubLocationID, "@IsUrgent", IsUrgent, "@UserID", User == null ? Guid.Empty : User.UserID);
+            BarCoding.InventoryRequestStackInfo request = result.Rows.Count == 0 ? null : FillObject<BarCoding.InventoryRequestStackInfo>(result.Rows[0]);
+            if (request == null || (request.InternalRequisitionID <= 0 && request.InventoryTransferRequestID <= 0))
+            {
+                Message = result.Columns.Contains("Message") && result.Rows.Count > 0 ? Convert.ToString(result.Rows[0]["Message"]) : "No request was made for " + PartCode + ".";
+                return null;
+            }
+            request.PartCode = PartCode;
+            request.Quantity = Quantity;
+            return request;
+        }
+
+        /// <summary>Removes a request made by ScanInventoryRequest; false, with the server's reason in Message, when it can't.</summary>
+        public virtual bool UndoScanInventoryRequest(BarCoding.InventoryRequestStackInfo Request, ref string Message)
+        {
+            object reason = Scalar("UndoScanInventoryRequest", "@InternalRequisitionID", Request.InternalRequisitionID,
+                "@InventoryTransferRequestID", Request.InventoryTransferRequestID);
+            Message = reason == null || reason == DBNull.Value ? string.Empty : reason.ToString();
+            return Message.Length == 0;
+        }
     }
 }

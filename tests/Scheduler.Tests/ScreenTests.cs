@@ -120,6 +120,28 @@ namespace ZALDETIA.SchedulerNET.Tests
             return Items.SingleOrDefault(i => i.Code == Code);
         }
 
+        public override InventoryManager.ItemLocationList GetItemLocation(int ItemMasterID)
+        {
+            return Items.Single(i => i.ItemID == ItemMasterID).ItemLocations;
+        }
+
+        public override DataTable GetUnitsOfMeasureForItemMaster(int ItemMasterID)
+        {
+            return GetUomInformationForItem(ItemMasterID);
+        }
+
+        public override BarCoding.InventoryRequestStackInfo ScanInventoryRequest(string PartCode, double Quantity, int UnitOfMeasureID, int DestinationLocationID,
+            int? SubLocationID, bool IsUrgent, ref string Message)
+        {
+            Writes.Add("request " + Quantity + " of " + PartCode + " in unit " + UnitOfMeasureID + " to " + DestinationLocationID);
+            if (Quantity > 100)
+            {
+                Message = "Not enough stock to request " + Quantity;
+                return null;
+            }
+            return new BarCoding.InventoryRequestStackInfo { InternalRequisitionID = 55, PartCode = PartCode, Quantity = Quantity };
+        }
+
         public override List<InventoryManager.VarianceType> GetAllReason()
         {
             return new List<InventoryManager.VarianceType> { new InventoryManager.VarianceType { VarianceTypeID = 5, VarianceName = "Damaged" } };
@@ -143,7 +165,8 @@ namespace ZALDETIA.SchedulerNET.Tests
             DataTable locations = new DataTable();
             locations.Columns.Add("BranchID", typeof(int));
             locations.Columns.Add("Name");
-            locations.Rows.Add(2, "Main");
+            locations.Columns.Add("IsActive", typeof(bool));
+            locations.Rows.Add(2, "Main", true);
             return locations;
         }
 
@@ -409,6 +432,23 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
 
             Assert.Equal(new[] { "count 9 part 40: 2 in unit 12" }, m_oData.Writes);
+        }
+
+        [Fact]
+        public void AnInventoryRequestScanAsksForTheQuantityInTheScannedUnitAndShowsTheRequisitionOrTheRefusal()
+        {
+            m_oData.Items.Add(new InventoryManager.InventoryItem { ItemID = 31, Code = "GL-100", Description = "Clear glass", UnitOfStock = "Each",
+                ItemLocations = new InventoryManager.ItemLocationList { new InventoryManager.ItemLocation { ItemMasterID = 31, BranchID = 2, Branch = "Main", QuantityOnHand = 10 } } });
+
+            using (Form request = (Form)m_oWindow.OpenScreen("Bar Coding/Inventory Request"))
+            {
+                Scan(request, "GL-100|3|Dozen");
+                Assert.Equal("Internal requisition INT55 created successfully", Find<Label>(request, "lblScanStatus").Text);
+
+                Scan(request, "GL-100|500");
+                Assert.Equal("Not enough stock to request 500", Find<Label>(request, "lblScanStatus").Text);
+                Assert.Equal(new[] { "request 3 of GL-100 in unit 12 to 2", "request 500 of GL-100 in unit 1 to 2" }, m_oData.Writes);
+            }
         }
 
         [Fact]

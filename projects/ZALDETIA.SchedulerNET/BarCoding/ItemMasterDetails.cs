@@ -1,3 +1,4 @@
+using System;
 using System.Drawing;
 using System.Windows.Forms;
 using ZALDETIA.InventoryManager;
@@ -10,6 +11,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
     /// </summary>
     public class ItemMasterDetails : UserControl
     {
+        private BaseDataAccess m_oDataAccess;
         private readonly Label lblCode = new Label { Name = "lblCode", Dock = DockStyle.Top, Height = 24 };
         private readonly Label lblDescription = new Label { Name = "lblDescription", Dock = DockStyle.Fill };
 
@@ -19,12 +21,21 @@ namespace ZALDETIA.SchedulerNET.BarCoding
             Controls.Add(lblCode);
         }
 
-        /// <summary>Shows the item.</summary>
+        /// <summary>Sets the data access the control reads the item's on-hand quantities with.</summary>
+        public void Initialize(BaseDataAccess DataAccess)
+        {
+            m_oDataAccess = DataAccess;
+        }
+
+        /// <summary>Shows the item, with its on-hand quantity at each location when a data access is set.</summary>
         public void SetData(InventoryItem Item)
         {
             BackColor = SystemColors.Control;
             lblCode.Text = Item.Code;
             lblDescription.Text = Item.Description;
+            if (m_oDataAccess != null)
+                foreach (ItemLocation location in m_oDataAccess.GetItemLocation(Item.ItemID))
+                    lblDescription.Text += Environment.NewLine + location.Branch + ": " + location.QuantityOnHand;
         }
 
         public void ClearData()
