@@ -234,7 +234,10 @@ namespace ZALDETIA.SchedulerNET
         // This enum is used to define locationtype of Location record.
         Both = 0,
         Manufacturing = 1,
-        Inventory = 2
+        Inventory = 2,
+        UseForProduction = Manufacturing,
+        Maintenance = 3,
+        _Destination = 4
     }
 
     /// <summary>
@@ -368,6 +371,8 @@ namespace ZALDETIA.SchedulerNET
         ScanReworkOrder = 18,
         ScanItemMaster = 19,
         InventoryForecasting = 20,
+        BarCodingInvAdjustment = ScanAdjustInventory,
+        InventoryRequest = ScanInventoryRequest,
     }
 
     public enum ScheduleControlSource

@@ -40,6 +40,11 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Purchasing", "Landed Cost Templates", () => { FormLandedCostTemplates form = new FormLandedCostTemplates(); form.Initialize(m_oDataAccess, m_oAppObject, Icon); return form; });
             AddScreen("Purchasing", "Vendor Discount Templates", () => { FormVendorDiscountTemplates form = new FormVendorDiscountTemplates(); form.Initialize(m_oDataAccess, Icon); return form; });
             AddScreen("Bar Coding", "Receive Parts", () => { FormReceiveParts form = new FormReceiveParts(); form.Initialize(m_oDataAccess, m_oConfig); return form; });
+            AddScreen("Bar Coding", "Inventory Adjustment", () => { FormScanInventoryAdjustment form = new FormScanInventoryAdjustment(); if (form.Initialize(m_oDataAccess)) return form; form.Dispose(); return null; });
+            AddScreen("Bar Coding", "Inventory Count", () => new FormScanInventoryCount(m_oDataAccess, m_oAppObject));
+            AddScreen("Bar Coding", "Inventory Request", () => new FormInventoryRequest(m_oDataAccess));
+            AddScreen("Bar Coding", "Container Branch", () => { FormScanEditContainerBranch form = new FormScanEditContainerBranch(); form.Initialize(m_oConfig, m_oAppObject, m_oDataAccess); return form; });
+            AddScreen("Bar Coding", "Parent Container", () => { FormScanParentContainer form = new FormScanParentContainer(); form.Initialize(m_oConfig, m_oAppObject, m_oDataAccess); return form; });
         }
 
         /// <summary>The entries, as "area/screen".</summary>
@@ -67,7 +72,7 @@ namespace ZALDETIA.SchedulerNET
             area.DropDownItems.Add(Name, null, (sender, e) => OpenScreen(key));
         }
 
-        /// <summary>Makes and initializes the screen of an entry and shows it; returns it.</summary>
+        /// <summary>Makes and initializes the screen of an entry and shows it; returns it (null when its Initialize refused to open it).</summary>
         public Control OpenScreen(string Key)
         {
             Control screen;
@@ -81,6 +86,8 @@ namespace ZALDETIA.SchedulerNET
                 Cursor = Cursors.Default;
             }
             Form form = screen as Form;
+            if (screen == null)
+                return null;
             if (form != null)
             {
                 form.Show(this);

@@ -112,6 +112,171 @@ namespace ZALDETIA.SchedulerNET.Tests
         {
             return Table("WorkOrderNumber", "QuoteNumber", "DateScanned", "HasErrors", "IndexKey", "LockID", "NumberOfAttempts");
         }
+
+        public List<InventoryManager.InventoryItem> Items = new List<InventoryManager.InventoryItem>();
+
+        public override InventoryManager.InventoryItem GetInventoryItemByCode(string Code)
+        {
+            return Items.SingleOrDefault(i => i.Code == Code);
+        }
+
+        public override InventoryManager.ItemLocationList GetItemLocation(int ItemMasterID)
+        {
+            return Items.Single(i => i.ItemID == ItemMasterID).ItemLocations;
+        }
+
+        public override DataTable GetUnitsOfMeasureForItemMaster(int ItemMasterID)
+        {
+            return GetUomInformationForItem(ItemMasterID);
+        }
+
+        public override BarCoding.InventoryRequestStackInfo ScanInventoryRequest(string PartCode, double Quantity, int UnitOfMeasureID, int DestinationLocationID,
+            int? SubLocationID, bool IsUrgent, ref string Message)
+        {
+            Writes.Add("request " + Quantity + " of " + PartCode + " in unit " + UnitOfMeasureID + " to " + DestinationLocationID);
+            if (Quantity > 100)
+            {
+                Message = "Not enough stock to request " + Quantity;
+                return null;
+            }
+            return new BarCoding.InventoryRequestStackInfo { InternalRequisitionID = 55, PartCode = PartCode, Quantity = Quantity };
+        }
+
+        public override List<InventoryManager.VarianceType> GetAllReason()
+        {
+            return new List<InventoryManager.VarianceType> { new InventoryManager.VarianceType { VarianceTypeID = 5, VarianceName = "Damaged" } };
+        }
+
+        public override InventoryManager.BranchList GetAllLocation(bool ParentBranch, LocationType Type)
+        {
+            return new InventoryManager.BranchList { new InventoryManager.Branch { BranchID = 2, BranchName = "Main" } };
+        }
+
+        public override void AdjustInventory(double AdjustBy, InventoryManager.QuantityAdjustType AdjustType, InventoryManager.ItemLocation Location, bool IsLotControlled, int LotID,
+            bool AdjustScrap, DateTime StartDate, string ReasonName, int ReasonID, InventoryManager.UpdateSubLocationInfo SubLocationInfo)
+        {
+            Writes.Add("adjust " + Location.ItemMasterID + "@" + Location.BranchID + " " + AdjustType + " by " + AdjustBy + " (" + ReasonName + ")");
+        }
+
+        public DataTable CountParts = Table("InventoryCountPartID", "ItemMasterID", "PartCode", "Description", "UnitDrawing", "UsesTags", "PartCount", "DisplayUnitOfMeasureID");
+
+        public override DataTable GetBranchesWithLocationType(LocationType Type)
+        {
+            DataTable locations = new DataTable();
+            locations.Columns.Add("BranchID", typeof(int));
+            locations.Columns.Add("Name");
+            locations.Columns.Add("IsActive", typeof(bool));
+            locations.Rows.Add(2, "Main", true);
+            return locations;
+        }
+
+        public override DataTable GetInventoryCounts(bool IncludeClosed, bool IncludeConfirmed)
+        {
+            DataTable counts = new DataTable();
+            counts.Columns.Add("InventoryCountID", typeof(int));
+            counts.Columns.Add("Name");
+            counts.Rows.Add(9, "Year end");
+            return counts;
+        }
+
+        public override DataTable GetInventoryCountPartsByPartCodeAndLocation(int InventoryCountID, string PartCode, int LocationID)
+        {
+            DataTable parts = CountParts.Clone();
+            foreach (DataRow part in CountParts.Select("PartCode = '" + PartCode + "'"))
+                parts.ImportRow(part);
+            return parts.Rows.Count == 0 ? null : parts;
+        }
+
+        public override bool HasAnyInventoryInSubLocation(int ItemMasterID, int BranchID)
+        {
+            return false;
+        }
+
+        public override bool InventoryCountPartUsesTags(int InventoryCountPartID, bool MasterTag)
+        {
+            return false;
+        }
+
+        public override DataTable GetUomInformationForItem(int ItemMasterID)
+        {
+            DataTable units = new DataTable();
+            units.Columns.Add("UnitID", typeof(int));
+            units.Columns.Add("UnitName");
+            units.Columns.Add("ConversionFactor", typeof(decimal));
+            units.Columns.Add("ItemMasterID", typeof(int));
+            units.Rows.Add(1, "Each", 1m, ItemMasterID);
+            units.Rows.Add(12, "Dozen", 12m, ItemMasterID);
+            return units;
+        }
+
+        public Dictionary<int, InventoryManager.ContainerWithQuantity> Containers = new Dictionary<int, InventoryManager.ContainerWithQuantity>();
+        public Dictionary<int, double> ContainerOwnQuantity = new Dictionary<int, double>();
+
+        public void AddContainer(int ID, string Code, int Location, int Parent, double Quantity)
+        {
+            Containers.Add(ID, new InventoryManager.ContainerWithQuantity { ContainerID = ID, ContainerCode = Code, LocationID = Location, ParentContainerID = Parent, IsActive = true });
+            ContainerOwnQuantity.Add(ID, Quantity);
+        }
+
+        public override InventoryManager.Container GetContainerByCode(string ContainerCode)
+        {
+            return Containers.Values.Where(c => c.ContainerCode == ContainerCode).Select(c => (InventoryManager.Container)c.Clone()).SingleOrDefault();
+        }
+
+        public override int GetLocationOrContainer(string Name, bool IsLocation, bool IncludeInactive)
+        {
+            return Containers.Values.Where(c => c.ContainerCode == Name).Select(c => c.ContainerID).SingleOrDefault();
+        }
+
+        public override InventoryManager.ContainerWithQuantity GetContainer(int ContainerID, bool CalculateTotalQuantityOnHand)
+        {
+            if (!Containers.ContainsKey(ContainerID))
+                return null;
+            InventoryManager.ContainerWithQuantity container = (InventoryManager.ContainerWithQuantity)Containers[ContainerID].Clone();
+            container.TotalQtyOnHandOfContainer = CalculateTotalQuantityOnHand ? GetTotalQuantityOnHandOfContainer(ContainerID) : 0;
+            return container;
+        }
+
+        public override double GetTotalQuantityOnHandOfContainer(int ContainerID)
+        {
+            return ContainerOwnQuantity[ContainerID] + Containers.Values.Where(c => c.ParentContainerID == ContainerID).Sum(c => GetTotalQuantityOnHandOfContainer(c.ContainerID));
+        }
+
+        public override void SaveContainer(InventoryManager.Container Container)
+        {
+            Containers[Container.ContainerID].ParentContainerID = Container.ParentContainerID;
+            Containers[Container.ContainerID].LocationID = Container.LocationID;
+        }
+
+        public override void UpdateContainerItemID(int PreviousParentContainerID, int ContainerID, string ContainerCode, int ParentContainerID)
+        {
+        }
+
+        public override InventoryManager.Branch GetParentBranchByName(string BranchName, bool IsLocation)
+        {
+            return BranchName == "East" ? new InventoryManager.Branch { BranchID = 3, BranchName = "East" } : null;
+        }
+
+        public override List<InventoryManager.ItemContainer> GetAllItemsForContainer(int ContainerID)
+        {
+            return new List<InventoryManager.ItemContainer>();
+        }
+
+        public override DateTime GetDateAndTime()
+        {
+            return DateTime.Now;
+        }
+
+        public override void SaveContainerTransaction(InventoryManager.ContainerTransaction Transaction)
+        {
+            Writes.Add(Transaction.Title + ": " + Transaction.ContainerID + " " + Transaction.PrevOnHandQuantity + "->" + Transaction.OnHandQuantity);
+        }
+
+        public override void SaveInventoryCountPartsEntriesFromScan(DataTable Parts, int InventoryCountID)
+        {
+            foreach (DataRow part in Parts.Rows)
+                Writes.Add("count " + InventoryCountID + " part " + part["InventoryCountPartID"] + ": " + part["PartCount"] + " in unit " + part["DisplayUnitOfMeasureID"]);
+        }
     }
 
     /// <summary>The main window's screens, each made and set up through its own Initialize, on data handed in.</summary>
@@ -219,6 +384,112 @@ namespace ZALDETIA.SchedulerNET.Tests
                 DataGridViewRow workOrder = Find<DataGridView>(queue, "dgvWorkOrders").Rows[0];
                 Assert.Equal("WO-1001", workOrder.Cells["colWorkOrder"].Value);
                 Assert.Equal("Yes", workOrder.Cells["colChildAssm"].Value);
+            }
+        }
+
+        private static void Scan(Control form, string code)
+        {
+            TextBox scanner = Find<TextBox>(form, "txtInput");
+            foreach (char c in code + "\r")
+                typeof(Control).GetMethod("OnKeyPress", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(scanner, new object[] { new KeyPressEventArgs(c) });
+        }
+
+        [Fact]
+        public void AnInventoryAdjustmentScanTakesTheScannedQuantityOffThePartAtTheLocationAndRefusesAnUnknownPart()
+        {
+            InventoryManager.InventoryItem glass = new InventoryManager.InventoryItem { ItemID = 31, Code = "GL-100", Description = "Clear glass",
+                ItemLocations = new InventoryManager.ItemLocationList { new InventoryManager.ItemLocation { ItemMasterID = 31, BranchID = 2, Branch = "Main", QuantityOnHand = 10 } } };
+            m_oData.Items.Add(glass);
+
+            using (Form adjustment = (Form)m_oWindow.OpenScreen("Bar Coding/Inventory Adjustment"))
+            {
+                Find<ComboBox>(adjustment, "cboLocation").SelectedIndex = 1;
+                Find<ComboBox>(adjustment, "cboDirection").SelectedItem = InventoryManager.QuantityAdjustmentDirection.Subtract;
+                Scan(adjustment, "GL-100|4");
+                Assert.Equal(new[] { "adjust 31@2 OnHandQuantity by -4 (Damaged)" }, m_oData.Writes);
+
+                Scan(adjustment, "GL-999");
+                Assert.Equal("Part GL-999 could not be found.", Find<Label>(adjustment, "lblScanStatus").Text);
+                Assert.Single(m_oData.Writes);
+            }
+        }
+
+        [Fact]
+        public void AnInventoryCountScanShowsThePartsCountInItsDisplayUnitAndSavesItToTheCount()
+        {
+            m_oData.CountParts.Rows.Add(40, 31, "GL-100", "Clear glass", null, false, 24, 12);
+
+            using (Form count = (Form)m_oWindow.OpenScreen("Bar Coding/Inventory Count"))
+            {
+                Scan(count, "GL-100");
+                Assert.Equal("2", Find<DataGridView>(count, "dgvParts").Rows[0].Cells["colCount"].Value.ToString());
+
+                Scan(count, "GL-555");
+                Assert.Equal("The part and location were not found for this count.", Find<Label>(count, "lblScanStatus").Text);
+
+                Scan(count, "GL-100");
+                Find<ToolStrip>(count, "tsParts").Items["tsbtnConfirmCount"].PerformClick();
+            }
+
+            Assert.Equal(new[] { "count 9 part 40: 2 in unit 12" }, m_oData.Writes);
+        }
+
+        [Fact]
+        public void AnInventoryRequestScanAsksForTheQuantityInTheScannedUnitAndShowsTheRequisitionOrTheRefusal()
+        {
+            m_oData.Items.Add(new InventoryManager.InventoryItem { ItemID = 31, Code = "GL-100", Description = "Clear glass", UnitOfStock = "Each",
+                ItemLocations = new InventoryManager.ItemLocationList { new InventoryManager.ItemLocation { ItemMasterID = 31, BranchID = 2, Branch = "Main", QuantityOnHand = 10 } } });
+
+            using (Form request = (Form)m_oWindow.OpenScreen("Bar Coding/Inventory Request"))
+            {
+                Scan(request, "GL-100|3|Dozen");
+                Assert.Equal("Internal requisition INT55 created successfully", Find<Label>(request, "lblScanStatus").Text);
+
+                Scan(request, "GL-100|500");
+                Assert.Equal("Not enough stock to request 500", Find<Label>(request, "lblScanStatus").Text);
+                Assert.Equal(new[] { "request 3 of GL-100 in unit 12 to 2", "request 500 of GL-100 in unit 1 to 2" }, m_oData.Writes);
+            }
+        }
+
+        [Fact]
+        public void AContainerScannedOntoANewParentMovesThereAndRecordsTheQuantitiesOfBothParentsAndOneOfItsOwnChildrenIsRefused()
+        {
+            m_oData.AddContainer(10, "PAL1", 2, 0, 5);
+            m_oData.AddContainer(1, "BOX1", 2, 10, 7);
+            m_oData.AddContainer(20, "CART", 3, 0, 0);
+
+            using (Form parent = (Form)m_oWindow.OpenScreen("Bar Coding/Parent Container"))
+            {
+                Scan(parent, "BOX1");
+                Scan(parent, "CART");
+                Assert.Equal(20, m_oData.Containers[1].ParentContainerID);
+                Assert.Equal(3, m_oData.Containers[1].LocationID);
+                Assert.Equal(new[] { "Parent Container and Branch Transfer (Scan): 1 0->0", "Parent Container and Branch Transfer (Scan) (BOX1 - Out): 10 12->5",
+                    "Parent Container and Branch Transfer (Scan) (BOX1 - In): 20 0->7" }, m_oData.Writes);
+
+                Scan(parent, "CART");
+                Scan(parent, "BOX1");
+                Assert.Equal("New parent container is a child of CART. Please input another parent container.", Find<Label>(parent, "lblScanStatus").Text);
+                Assert.Equal(0, m_oData.Containers[20].ParentContainerID);
+            }
+        }
+
+        [Fact]
+        public void AContainerScannedToAnotherBranchLeavesItsParentThereAndAnUnknownBranchIsRefused()
+        {
+            m_oData.AddContainer(10, "PAL1", 2, 0, 5);
+            m_oData.AddContainer(1, "BOX1", 2, 10, 7);
+
+            using (Form branch = (Form)m_oWindow.OpenScreen("Bar Coding/Container Branch"))
+            {
+                Scan(branch, "BOX1");
+                Scan(branch, "North");
+                Assert.Equal("Branch name North does not exist", Find<Label>(branch, "lblScanStatus").Text);
+
+                Scan(branch, "East");
+                Assert.Equal(3, m_oData.Containers[1].LocationID);
+                Assert.Equal(0, m_oData.Containers[1].ParentContainerID);
+                Assert.Equal(new[] { "Branch Transfer (Scan): 1 0->0", "Branch Transfer (Scan) (BOX1 - Out): 10 12->5" }, m_oData.Writes);
             }
         }
 
