@@ -2,7 +2,7 @@ using System.Drawing;
 
 namespace TormeVex
 {
-    public static class CommonFunctions
+    public static partial class CommonFunctions
     {
         /// <summary>
         /// The background of a question's row: highlighted while a question that stops is

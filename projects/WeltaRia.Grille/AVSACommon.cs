@@ -5,7 +5,7 @@ using System.Collections.Generic;
 namespace WeltaRia
 {
     /// <summary>The common PK script object of a brand.</summary>
-    public abstract class AVSACommon : AVSAObject
+    public abstract partial class AVSACommon : AVSAObject
     {
 
         public DateTime MarkupDate { get; set; }

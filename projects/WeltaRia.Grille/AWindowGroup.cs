@@ -11,7 +11,7 @@ namespace WeltaRia
     /// A configured product selection: its windowsets, the objects the program hands it, its
     /// mull window groups and its dimensions.
     /// </summary>
-    public abstract class AWindowGroup : AVSAObject
+    public abstract partial class AWindowGroup : AVSAObject
     {
 
         public WindowsetList WindowSets { get; } = new WindowsetList();

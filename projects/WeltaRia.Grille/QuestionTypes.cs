@@ -12,7 +12,7 @@ namespace WeltaRia
         SingleList,
         MultiList,
         YesNo,
-        FLOAT,
+        Float,
         TEXT,
         LIST,
         LOOKUP,

@@ -8,7 +8,7 @@ using System.Collections.Generic;
 namespace WeltaRia
 {
     /// <summary>The tip-to-tip measurements with their names.</summary>
-    public class TipToTipTypesWrapperList : List<TipToTipTypesWrapper>, ICloneable
+    public partial class TipToTipTypesWrapperList : List<TipToTipTypesWrapper>, ICloneable
     {
         /// <summary>A copy with copies of the wrappers, so renaming one leaves the other list as it was.</summary>
         public object Clone()

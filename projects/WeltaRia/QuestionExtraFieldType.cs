@@ -11,5 +11,11 @@ namespace WeltaRia
         AnswerIdentifier,
         DataMethod,
         Undefined,
+        Window,
+        WindowsetDimension,
+        WindowDimension,
+        GrillePatternQuestion,
+        WindowsetLayout,
+        Wrapping,
     }
 }

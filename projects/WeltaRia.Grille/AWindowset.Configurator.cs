@@ -1,0 +1,71 @@
+using System;
+using System.Linq;
+using TormeVex;
+
+namespace WeltaRia
+{
+    public partial class AWindowset
+    {
+        public float EndX
+        {
+            get { return StartX + Width; }
+        }
+
+        public float EndY
+        {
+            get { return StartY + Height; }
+        }
+
+        /// <summary>How the set's tip-to-tip measurements are entered.</summary>
+        public TipToTipTypes TipToTipType { get; set; }
+
+        // Which tip-to-tip measurements the set offers (its PK library turns them on).
+        public bool TipToTipCustom1Visible { get; set; }
+        public bool TipToTipCustom2Visible { get; set; }
+        public bool TipToTipMasonryVisible { get; set; }
+        public bool TipToTipROVisible { get; set; }
+        public bool TipToTipBrickMouldVisible { get; set; }
+        public bool TipToTipSashOpeningVisible { get; set; }
+        public bool TipToTipGlassVisible { get; set; }
+        public bool TipToTipInsideJambVisible { get; set; }
+        public bool TipToTipScreenVisible { get; set; }
+        public bool TipToTipGrilleVisible { get; set; }
+        public bool TipToTipUpperSashOnlyVisible { get; set; }
+        public bool TipToTipLowerSashOnlyVisible { get; set; }
+        public bool TipToTipCallSizeVisible { get; set; }
+
+        /// <summary>The entered tip-to-tip measurement takes its new value.</summary>
+        public virtual void TrackTipToTipDimensionChange(DimensionList TipToTipDimensions, Dimension ChangedDimension, float NewValue, AnsweredBy answeredBy)
+        {
+            ChangedDimension.SetValueAndAnsweredBy(NewValue, answeredBy);
+        }
+
+        /// <summary>
+        /// Lays the set's windows out in its NumberWide by NumberHigh grid, in order, row by row
+        /// from the set's start: the set's width less its vertical mulls is shared equally by
+        /// the columns, its height less its horizontal mulls by the rows.
+        /// </summary>
+        public virtual void FillWindowsWrap()
+        {
+            if (Windows.Count == 0)
+                return;
+            int wide = Math.Max(1, NumberWide);
+            int high = Math.Max(1, (Windows.Count + wide - 1) / wide);
+            float vertical = mulls.Where(m => m.Orientation == MullOrientations.Vertical).Sum(m => m.Width);
+            float horizontal = mulls.Where(m => m.Orientation == MullOrientations.Horizontal).Sum(m => m.Width);
+            float columnWidth = (Width - vertical) / wide;
+            float rowHeight = (Height - horizontal) / high;
+            float verticalGap = wide > 1 ? vertical / (wide - 1) : 0f;
+            float horizontalGap = high > 1 ? horizontal / (high - 1) : 0f;
+            for (int i = 0; i < Windows.Count; i++)
+            {
+                AWindow window = Windows[i];
+                int column = i % wide, row = i / wide;
+                window.Width = columnWidth;
+                window.Height = rowHeight;
+                window.StartX = StartX + column * (columnWidth + verticalGap);
+                window.StartY = StartY + row * (rowHeight + horizontalGap);
+            }
+        }
+    }
+}
