@@ -5,7 +5,8 @@ namespace WeltaRia.CommonQAManagement
 {
     /// <summary>
     /// Applies an answer chosen on the configurator's common screen to the matching question or
-    /// dimension of each selected window (or of the selected window set).
+    /// dimension of each selected window (or of the selected window set), through the owner's
+    /// Track hooks, so that a PK class reacts to the change.
     /// </summary>
     public class Applicator
     {
@@ -19,13 +20,12 @@ namespace WeltaRia.CommonQAManagement
         /// <summary>Sets the answer with that ID on each window's question; true when one changed.</summary>
         public bool ApplyQuestionToWindowList(QuestionGroup questionGroup, Question question, Guid AnswerID, WindowList windows, AnsweredBy answeredBy)
         {
-            return Apply(questionGroup, question, windows, q =>
+            return Apply(questionGroup, question, windows, (window, q) =>
             {
                 Answer answer = q.Answers.Find(a => a.ID == AnswerID);
                 if (answer == null || q.CurrentAnswer == answer)
                     return false;
-                q.CurrentAnswer = answer;
-                q.AnsweredBy = answeredBy;
+                window.TrackQuestionChange(q, answer, answeredBy);
                 return true;
             });
         }
@@ -33,12 +33,13 @@ namespace WeltaRia.CommonQAManagement
         /// <summary>Sets the text on each window's question; true when one changed.</summary>
         public bool ApplyQuestionToWindowList(QuestionGroup questionGroup, Question question, string value, WindowList windows, AnsweredBy answeredBy)
         {
-            return Apply(questionGroup, question, windows, q =>
+            return Apply(questionGroup, question, windows, (window, q) =>
             {
                 if (q.CurrentStringValue == value)
                     return false;
                 q.CurrentStringValue = value;
                 q.AnsweredBy = answeredBy;
+                window.TrackQuestionChange();
                 return true;
             });
         }
@@ -46,11 +47,11 @@ namespace WeltaRia.CommonQAManagement
         /// <summary>Sets the number on each window's question; true when one changed.</summary>
         public bool ApplyQuestionToWindowList(QuestionGroup questionGroup, Question question, float value, WindowList windows, AnsweredBy answeredBy)
         {
-            return Apply(questionGroup, question, windows, q =>
+            return Apply(questionGroup, question, windows, (window, q) =>
             {
                 if (q.CurrentFloatValue == value)
                     return false;
-                q.SetCurrentFloatValueAndAnsweredBy(value, answeredBy);
+                window.TrackQuestionChange(q, value, answeredBy);
                 return true;
             });
         }
@@ -61,12 +62,12 @@ namespace WeltaRia.CommonQAManagement
         /// </summary>
         public bool ApplyDimensionToWindowList(Dimension dimension, Guid AnswerID, WindowList windows, AWindowset windowset, AnsweredBy answeredBy)
         {
-            return ApplyDimension(dimension, windows, windowset, d =>
+            return ApplyDimension(dimension, windows, windowset, (owner, d) =>
             {
                 Answer answer = d.Answers.Find(a => a.ID == AnswerID);
                 if (answer == null || d.CurrentAnswer == answer)
                     return false;
-                d.SetCurrentAnswerAndAnsweredBy(answer, answeredBy);
+                owner.TrackDimensionChange(d, answer, answeredBy);
                 return true;
             });
         }
@@ -77,23 +78,23 @@ namespace WeltaRia.CommonQAManagement
         /// </summary>
         public bool ApplyDimensionToWindowList(Dimension dimension, float value, WindowList windows, AWindowset windowset, AnsweredBy answeredBy)
         {
-            return ApplyDimension(dimension, windows, windowset, d =>
+            return ApplyDimension(dimension, windows, windowset, (owner, d) =>
             {
                 if (d.Value == value)
                     return false;
-                d.SetValueAndAnsweredBy(value, answeredBy);
+                owner.TrackDimensionChange(d, value, answeredBy);
                 return true;
             });
         }
 
-        private static bool Apply(QuestionGroup questionGroup, Question question, WindowList windows, Func<Question, bool> set)
+        private static bool Apply(QuestionGroup questionGroup, Question question, WindowList windows, Func<AWindow, Question, bool> set)
         {
             bool changed = false;
             foreach (AWindow window in windows)
             {
                 QuestionGroup group = questionGroup == null ? null : window.QuestionGroups[questionGroup.BackendName];
                 Question target = group != null ? group.Questions[question.BackendName] : window.QuestionGroups.FindQuestion(question.BackendName);
-                if (target != null && set(target))
+                if (target != null && set(window, target))
                 {
                     changed = true;
                 }
@@ -101,18 +102,18 @@ namespace WeltaRia.CommonQAManagement
             return changed;
         }
 
-        private static bool ApplyDimension(Dimension dimension, WindowList windows, AWindowset windowset, Func<Dimension, bool> set)
+        private static bool ApplyDimension(Dimension dimension, WindowList windows, AWindowset windowset, Func<AVSAObject, Dimension, bool> set)
         {
             Dimension setDimension = windowset == null ? null : windowset.Dimensions[dimension.BackendName];
             if (setDimension != null)
             {
-                return set(setDimension);
+                return set(windowset, setDimension);
             }
             bool changed = false;
             foreach (AWindow window in windows)
             {
                 Dimension target = window.Dimensions == null ? null : window.Dimensions[dimension.BackendName];
-                if (target != null && set(target))
+                if (target != null && set(window, target))
                 {
                     changed = true;
                 }
