@@ -1,6 +1,8 @@
+using System;
 using System.Collections.Generic;
 using System.Linq;
 using TormeVex;
+using WeltaRia.CommonQAManagement;
 using Xunit;
 
 namespace WeltaRia.BusinessLogic.Tests
@@ -78,6 +80,42 @@ namespace WeltaRia.BusinessLogic.Tests
 
             Assert.Equal(new[] { 5f, 30f, 36f, 30f }, new[] { left.StartX, left.Width, right.StartX, right.Width });
             Assert.Equal(new[] { 48f, 48f, 1f }, new[] { left.Height, right.Height, right.StartY });
+        }
+
+        private static Window WindowAsking(string group, Question question)
+        {
+            Window window = new Window();
+            QuestionGroup questions = new QuestionGroup { BackendName = group };
+            questions.Questions.Add(question);
+            window.QuestionGroups.Add(questions);
+            return window;
+        }
+
+        [Fact]
+        public void AChosenAnswerIsAppliedToTheSelectedWindowsThatAskIt()
+        {
+            Answer white = new Answer { BackendName = "White", ID = Guid.NewGuid() };
+            Question color = new Question { BackendName = "Color", Answers = new AnswerList { new Answer { BackendName = "Tan", ID = Guid.NewGuid() }, white } };
+            Question copy = color.Clone();
+            copy.Answers = new AnswerList { white };
+            Window first = WindowAsking("Unit", color), second = WindowAsking("Unit", copy), other = WindowAsking("Glass", new Question { BackendName = "Grille", Answers = new AnswerList { white } });
+            WindowGroup group = new WindowGroup();
+            Applicator applicator = new Applicator(group);
+            WindowList selected = new WindowList { first, second, other };
+
+            Assert.True(applicator.ApplyQuestionToWindowList(new QuestionGroup { BackendName = "Unit" }, color, white.ID, selected, AnsweredBy.User));
+            Assert.Same(white, color.CurrentAnswer);
+            Assert.Same(white, copy.CurrentAnswer);
+            Assert.Null(other.QuestionGroups[0].Questions[0].CurrentAnswer);
+            // The same answer again changes nothing.
+            Assert.False(applicator.ApplyQuestionToWindowList(new QuestionGroup { BackendName = "Unit" }, color, white.ID, selected, AnsweredBy.User));
+
+            // A typed width goes to the window set's dimension of that name.
+            Windowset set = new Windowset();
+            Dimension width = new Dimension { BackendName = "Width", Value = 30f };
+            set.Dimensions.Add(width);
+            Assert.True(applicator.ApplyDimensionToWindowList(new Dimension { BackendName = "Width" }, 36.5f, selected, set, AnsweredBy.User));
+            Assert.Equal(36.5f, width.Value);
         }
     }
 }
