@@ -8,12 +8,12 @@ namespace WeltaRia
     {
         public int SeqID { get; set; }
 
-        /// <summary>The grille application changed: the window's grille engine is laid out again.</summary>
+        /// <summary>Raised when the grille application changes: the window keeps nothing of its own to update.</summary>
         public override void GrilleAppChange()
         {
         }
 
-        /// <summary>The grille pattern changed: the window's grille engine is laid out again.</summary>
+        /// <summary>Raised when the grille pattern changes: the window keeps nothing of its own to update.</summary>
         public override void GrillePatternChange()
         {
         }

@@ -116,6 +116,11 @@ namespace WeltaRia.BusinessLogic.Tests
             set.Dimensions.Add(width);
             Assert.True(applicator.ApplyDimensionToWindowList(new Dimension { BackendName = "Width" }, 36.5f, selected, set, AnsweredBy.User));
             Assert.Equal(36.5f, width.Value);
+            // With no set, the group's own dimension.
+            Dimension height = new Dimension { BackendName = "Height", Value = 10f };
+            group.Dimensions.Add(height);
+            Assert.True(applicator.ApplyDimensionToWindowList(new Dimension { BackendName = "Height" }, 60f, selected, null, AnsweredBy.User));
+            Assert.Equal(60f, height.Value);
         }
     }
 }

@@ -57,8 +57,8 @@ namespace WeltaRia.CommonQAManagement
         }
 
         /// <summary>
-        /// Sets the answer with that ID on the window set's dimension of that name, or else on each
-        /// window's; true when one changed.
+        /// Sets the answer with that ID on the window set's dimension of that name (the group's
+        /// when no set is given), or else on each window's; true when one changed.
         /// </summary>
         public bool ApplyDimensionToWindowList(Dimension dimension, Guid AnswerID, WindowList windows, AWindowset windowset, AnsweredBy answeredBy)
         {
@@ -73,8 +73,8 @@ namespace WeltaRia.CommonQAManagement
         }
 
         /// <summary>
-        /// Sets the value on the window set's dimension of that name, or else on each window's;
-        /// true when one changed.
+        /// Sets the value on the window set's dimension of that name (the group's when no set is
+        /// given), or else on each window's; true when one changed.
         /// </summary>
         public bool ApplyDimensionToWindowList(Dimension dimension, float value, WindowList windows, AWindowset windowset, AnsweredBy answeredBy)
         {
@@ -102,12 +102,13 @@ namespace WeltaRia.CommonQAManagement
             return changed;
         }
 
-        private static bool ApplyDimension(Dimension dimension, WindowList windows, AWindowset windowset, Func<AVSAObject, Dimension, bool> set)
+        private bool ApplyDimension(Dimension dimension, WindowList windows, AWindowset windowset, Func<AVSAObject, Dimension, bool> set)
         {
-            Dimension setDimension = windowset == null ? null : windowset.Dimensions[dimension.BackendName];
-            if (setDimension != null)
+            AVSAObject owner = windowset != null ? (AVSAObject)windowset : windowGroup;
+            Dimension ownDimension = windowset != null ? windowset.Dimensions[dimension.BackendName] : windowGroup.Dimensions[dimension.BackendName];
+            if (ownDimension != null)
             {
-                return set(windowset, setDimension);
+                return set(owner, ownDimension);
             }
             bool changed = false;
             foreach (AWindow window in windows)
