@@ -1,0 +1,21 @@
+namespace WeltaRia
+{
+    /// <summary>
+    /// The quoting program's window: the model's AWindow as the configurator makes it. Its
+    /// serialization is part 112's Window.Serialization.cs.
+    /// </summary>
+    public partial class Window : AWindow
+    {
+        public int SeqID { get; set; }
+
+        /// <summary>Raised when the grille application changes: the window keeps nothing of its own to update.</summary>
+        public override void GrilleAppChange()
+        {
+        }
+
+        /// <summary>Raised when the grille pattern changes: the window keeps nothing of its own to update.</summary>
+        public override void GrillePatternChange()
+        {
+        }
+    }
+}
