@@ -39,6 +39,7 @@ namespace WeltaRia.ClientApplication
             {
                 m_oVendorHost = new VendorRemoteHost(AppObject, LoginState.Authenticated, m_oProgrammingPoints);
                 m_oVendorHost.Initalize();
+                VendorRemoteHost.QuoteAction += VendorHost_QuoteAction;
             }
         }
 
@@ -103,10 +104,25 @@ namespace WeltaRia.ClientApplication
             AppObject.LocalDataAccess.DeleteQuote(gQuoteID);
         }
 
+        /// <summary>
+        /// A vendor's system asks for a quote action through the remoting host: a quote it gets by
+        /// ID is loaded without the UI and handed back closed. The other actions' handlers (copy,
+        /// reopen, proposal, won/lost...) and CreateNewQuote's are in no part.
+        /// </summary>
+        private bool VendorHost_QuoteAction(QuoteInputData qid, QuoteActions action, bool SuppressUI)
+        {
+            if (action == QuoteActions.NormalGetByID)
+                return LoadQuoteNoUI(qid.QuoteID);
+            return false;
+        }
+
         private void Form1_FormClosed(object sender, FormClosedEventArgs e)
         {
             if (m_oVendorHost != null)
+            {
+                VendorRemoteHost.QuoteAction -= VendorHost_QuoteAction;
                 m_oVendorHost.Dispose();
+            }
         }
     }
 }

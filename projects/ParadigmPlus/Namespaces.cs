@@ -11,7 +11,6 @@ namespace ZALDETIA.ContactManagement.UIFactory { }
 namespace TormeVexCap.Computable { }
 namespace TormeVexCap.Conversions { }
 namespace ZALDETIA.ExportManager.RequestOrderExport { }
-namespace WeltaRia.DealerVendor.ClassProcess { }
 namespace WeltaRia.CallOldConversion.AlloFactory { }
 namespace ZALDETIA.BraberenUI.MasterControls { }
 namespace TormeVex.ZALDETIAArrayList3NameSpace { }
@@ -28,7 +27,7 @@ namespace WeltaRia.ProgrammingPoints.RemoteDataAccessInterface { }
 namespace WeltaRia.LocalDataAccess { }
 namespace WeltaRia.ExtraPricing { }
 namespace WeltaRia.ExportManager.Quote.QuoteExcel { }
-namespace ZALDETIA.DealerVendor { }
+namespace WeltaRia.DealerVendor.ClassProcess { }
 namespace ZALDETIA.DataAccess { }
 namespace ZALDETIA.CustomUIFramework.Events { }
 namespace WeltaRia.ClientApplication.CallOldParadigm { }

@@ -85,6 +85,7 @@ namespace WeltaRia.ClientApplication
             BrandDatabaseType eDatabaseType = ZALDETIA.LocalDataAccess.DBFactory.GetDataProviderType(sDatabase) == DataProviderType.SQLite ? BrandDatabaseType.SqlLite : BrandDatabaseType.Access;
             oAppObject.LocalDataAccess = new ZALDETIA.LocalDataAccess.clsDataAccess(eDatabaseType, sDatabase, oAppObject.AppPath, oUser.UserID, AppConfig, new ZALDETIA.LocalDataAccess.CacheOptions());
             oAppObject.DataAccess = oAppObject.LocalDataAccess;
+            oAppObject.VendorProcessList = new ZALDETIA.DealerVendor.DealerVendorProcessList();
             if (!string.IsNullOrEmpty(AppConfig.SQLServerConnectionString))
                 oAppObject.CreateRemoteDataAccessSQL(true);
             LoginState = LoginState.Authenticated;

@@ -96,6 +96,12 @@ namespace ZALDETIA.ApplicationObject
         /// <summary>The file, in the application's folder, the vendor remoting host writes its TCP port to for the vendor's system.</summary>
         public string VendorModePortFile { get; set; } = "VendorModePort.txt";
 
+        /// <summary>The vendor systems the client starts for its quotes (the client's DealerVendorProcessList).</summary>
+        public object VendorProcessList { get; set; }
+
+        /// <summary>Whether the vendor remoting host is running a vendor system's request.</summary>
+        public bool RunningRemoteVendorFunction { get; set; }
+
         /// <summary>The folder the application runs from.</summary>
         public string AppPath { get; set; } = System.AppDomain.CurrentDomain.BaseDirectory;
 

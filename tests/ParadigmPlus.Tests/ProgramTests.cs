@@ -104,10 +104,16 @@ namespace ParadigmPlus.Tests
                 // A quote the user changed on this machine goes to the server before the vendor gets it.
                 clsQuotation oQuote = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house" };
                 Assert.True(oAppObject.LocalDataAccess.AddSmartQuote(oQuote, m_gUser, false, LocalQuoteDirtyBit.Changed));
+                // Then Form1 loads it without the UI and hands it back closed.
+                QuoteClosedListener oListener = new QuoteClosedListener();
+                oVendor.QuoteClosed += oListener.Closed;
                 string sOutput;
-                oVendor.RunFunction("<QuoteInputData Action=\"GetQuoteByID\" QuoteID=\"" + oQuote.QuotationID + "\" />", out sOutput);
+                Assert.True(oVendor.RunFunction("<QuoteInputData Action=\"GetQuoteByID\" QuoteID=\"" + oQuote.QuotationID + "\" />", out sOutput));
                 Assert.Contains("Lake house", File.ReadAllText(Path.Combine(m_sData, "Quotes", oQuote.QuotationID + ".xml")));
                 Assert.Equal(LocalQuoteDirtyBit.ZALDETIASync, oAppObject.LocalDataAccess.GetQuoteDirtyBit(oQuote.QuotationID));
+                Assert.False(oVendor.HasException);
+                Assert.Contains("Lake house", oListener.OutputData);
+                oVendor.QuoteClosed -= oListener.Closed;
                 File.Delete(Path.Combine(ProgramFolder, oQuote.QuotationID.ToString()));
 
                 oAppObject.NetworkIsAvailable = false;
@@ -115,6 +121,17 @@ namespace ParadigmPlus.Tests
                 Assert.Contains("cannot be downloaded without a network connection", oVendor.RemoteErrorMessages);
                 oForm.Close();
             }
+        }
+    }
+
+    /// <summary>The vendor's side of the quote-closed event: what the client handed back.</summary>
+    public class QuoteClosedListener : MarshalByRefObject
+    {
+        public string OutputData;
+
+        public void Closed(string OutputData)
+        {
+            this.OutputData = OutputData;
         }
     }
 

@@ -598,7 +598,6 @@ namespace WeltaRia.ClientApplication
 
         #region RemoteVendorCallBacks
 
-#if CONFIGURATOR // waits for the configurator (issue 18): the quote load updates the lines through it
         /// <summary>
         /// Opens a quote for use by a remote vendor process
         /// </summary>
@@ -645,7 +644,6 @@ namespace WeltaRia.ClientApplication
             }
             return foundqt;
         }
-#endif
 
 
         #endregion
