@@ -23,6 +23,7 @@ namespace WeltaRia.ClientApplication
         /// <summary>The quotes open in the window, by quote ID.</summary>
         private readonly Dictionary<Guid, CurrentQuote> m_oCQ = new Dictionary<Guid, CurrentQuote>();
         private QuoteControl m_oQuoteControl;
+        private ProjectControl projectControl1;
         private MainMenu mainMenu1;
         private MenuItem menuItemTools;
         private MenuItem menuItemSetBraberenPassword;
@@ -46,6 +47,7 @@ namespace WeltaRia.ClientApplication
         private void InitializeComponent()
         {
             this.m_oQuoteControl = new QuoteControl();
+            this.projectControl1 = new ProjectControl(AppObject);
             this.mainMenu1 = new MainMenu();
             this.menuItemTools = new MenuItem();
             this.menuItemSetBraberenPassword = new MenuItem();
@@ -54,6 +56,9 @@ namespace WeltaRia.ClientApplication
             this.SuspendLayout();
             this.m_oQuoteControl.Dock = DockStyle.Fill;
             this.m_oQuoteControl.Name = "m_oQuoteControl";
+            this.projectControl1.Dock = DockStyle.Left;
+            this.projectControl1.Width = 250;
+            this.projectControl1.Name = "projectControl1";
             this.mainMenu1.MenuItems.Add(this.menuItemTools);
             this.menuItemTools.Text = "&Tools";
             this.menuItemTools.MenuItems.AddRange(new MenuItem[] { this.menuItemSetBraberenPassword, this.menuItemBraberenViews, this.menuItemFaxQueue });
@@ -64,6 +69,7 @@ namespace WeltaRia.ClientApplication
             this.menuItemFaxQueue.Text = "&Fax Queue...";
             this.menuItemFaxQueue.Click += new EventHandler(this.menuItemFaxQueue_Click);
             this.Controls.Add(this.m_oQuoteControl);
+            this.Controls.Add(this.projectControl1);
             this.Menu = this.mainMenu1;
             this.ClientSize = new System.Drawing.Size(1024, 700);
             this.Name = "Form1";

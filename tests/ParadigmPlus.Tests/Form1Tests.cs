@@ -87,10 +87,16 @@ namespace ParadigmPlus.Tests
             clsQuotation oAlternate = SaveQuote(QuoteStatus.Open);
             clsQuotation oQuote = SaveQuote(QuoteStatus.Open, oAlternate.QuotationID);
 
-            Assert.Contains("delete this quote", Answer(() => m_oForm.OnDeleteQuote(oQuote.QuotationID), DialogResult.No));
+            // Through the project tree's menu on the quote's node.
+            ProjectControl oTree = (ProjectControl)m_oForm.Controls["projectControl1"];
+            oTree.AddRecentQuotes(new System.Collections.ArrayList { oQuote.QuotationID });
+            oTree.SelectedNode = oTree.Nodes["Lake house"].Nodes[0];
+            ToolStripItem oDelete = oTree.ContextMenuStrip.Items[1];
+            Assert.Contains("delete this quote", Answer(oDelete.PerformClick, DialogResult.No));
             Assert.Equal(QuoteStatus.Open, m_oAppObject.LocalDataAccess.GetQuoteLimitedInfo(oQuote.QuotationID, false).Status);
 
-            Answer(() => m_oForm.OnDeleteQuote(oQuote.QuotationID), DialogResult.Yes);
+            Answer(oDelete.PerformClick, DialogResult.Yes);
+            Assert.Empty(oTree.Nodes);
             foreach (Guid gID in new[] { oQuote.QuotationID, oAlternate.QuotationID })
             {
                 Assert.Equal(QuoteStatus.eDeleted, m_oAppObject.LocalDataAccess.GetQuoteLimitedInfo(gID, false).Status);

@@ -1,0 +1,147 @@
+using System;
+using System.Collections;
+using System.Windows.Forms;
+using WeltaRia.BraberenResources;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.IDataAccess;
+
+namespace WeltaRia.ClientApplication
+{
+    /// <summary>
+    /// Form1's project tree: a node for each project and under it the quotes Form1 hands it, with
+    /// their child quotes once loaded. Its menu runs Form1's quote callbacks on the selected quote,
+    /// and a project renamed in it is renamed in Form1's open quotes of that project.
+    /// </summary>
+    public class ProjectControl : TreeView
+    {
+        private readonly clsApplicationObject AppObject;
+
+        public ProjectControl(clsApplicationObject AppObject)
+        {
+            this.AppObject = AppObject;
+            LabelEdit = true;
+            ContextMenuStrip = new ContextMenuStrip();
+            ContextMenuStrip.Items.Add("Rename Project", null, (sender, e) => SelectedProjectNode.BeginEdit());
+            ContextMenuStrip.Items.Add(Strings.DeleteQuote, null, (sender, e) => { Guid gQuoteID = SelectedQuoteID; MainForm.OnDeleteQuote(gQuoteID); UpdateQuote(gQuoteID); });
+            ContextMenuStrip.Items.Add("View Quote XML", null, (sender, e) => MainForm.OnViewQuoteXML(SelectedQuoteID));
+            ContextMenuStrip.Items.Add(Strings.ResetLock, null, (sender, e) => MainForm.OnResetQuoteLock(SelectedQuoteID));
+            ContextMenuStrip.Items.Add(Strings.ResetLastUpdate, null, (sender, e) => MainForm.OnResetQuoteLastUpdate(SelectedQuoteID));
+            ContextMenuStrip.Opening += (sender, e) => e.Cancel = SelectedNode == null;
+            BeforeLabelEdit += (sender, e) => e.CancelEdit = e.Node.Parent != null;
+            AfterLabelEdit += ProjectControl_AfterLabelEdit;
+        }
+
+        private Form1 MainForm
+        {
+            get { return (Form1)FindForm(); }
+        }
+
+        private TreeNode SelectedProjectNode
+        {
+            get
+            {
+                TreeNode oNode = SelectedNode;
+                while (oNode.Parent != null)
+                    oNode = oNode.Parent;
+                return oNode;
+            }
+        }
+
+        /// <summary>The selected quote's ID; Guid.Empty when a project is selected.</summary>
+        private Guid SelectedQuoteID
+        {
+            get { return SelectedNode.Tag is Guid ? (Guid)SelectedNode.Tag : Guid.Empty; }
+        }
+
+        /// <summary>Shows the quotes (their IDs) under their projects.</summary>
+        public void AddRecentQuotes(ArrayList QuoteIDs)
+        {
+            foreach (Guid gQuoteID in QuoteIDs)
+            {
+                QuoteLimitedInfo oInfo = AppObject.DataAccess.GetQuoteLimitedInfo(gQuoteID, false);
+                if (oInfo == null || FindQuoteNode(Nodes, gQuoteID) != null)
+                    continue;
+                TreeNode oProject = Nodes[oInfo.ProjectName] ?? Nodes.Add(oInfo.ProjectName, oInfo.ProjectName);
+                oProject.Nodes.Add(new TreeNode(oInfo.QuoteName) { Tag = gQuoteID });
+                oProject.Expand();
+            }
+        }
+
+        /// <summary>Refreshes every quote shown.</summary>
+        public void UpdateMe()
+        {
+            ArrayList oQuoteIDs = new ArrayList();
+            CollectQuoteIDs(Nodes, oQuoteIDs);
+            foreach (Guid gQuoteID in oQuoteIDs)
+                UpdateQuote(gQuoteID);
+        }
+
+        /// <summary>Refreshes the quote's name; a quote deleted or gone leaves the tree, and so does a project left empty.</summary>
+        public void UpdateQuote(Guid QuoteID)
+        {
+            TreeNode oNode = FindQuoteNode(Nodes, QuoteID);
+            if (oNode == null)
+                return;
+            QuoteLimitedInfo oInfo = AppObject.DataAccess.GetQuoteLimitedInfo(QuoteID, false);
+            if (oInfo != null && oInfo.Status != TormeVex.Quotation.QuoteStatus.eDeleted)
+            {
+                oNode.Text = oInfo.QuoteName;
+                return;
+            }
+            TreeNode oProject = oNode.Parent;
+            oNode.Remove();
+            if (oProject.Parent == null && oProject.Nodes.Count == 0)
+                oProject.Remove();
+        }
+
+        /// <summary>Shows the quote's child quotes (alternates, templates) under it.</summary>
+        public void ForceLoadChildren(Guid QuoteID)
+        {
+            TreeNode oNode = FindQuoteNode(Nodes, QuoteID);
+            QuoteLimitedInfo oInfo = AppObject.DataAccess.GetQuoteLimitedInfo(QuoteID, true);
+            if (oNode == null || oInfo == null)
+                return;
+            oNode.Nodes.Clear();
+            foreach (QuoteLimitedInfo oChild in oInfo.Children)
+                oNode.Nodes.Add(new TreeNode(oChild.QuoteName) { Tag = oChild.QuoteID });
+            oNode.Expand();
+        }
+
+        private void ProjectControl_AfterLabelEdit(object sender, NodeLabelEditEventArgs e)
+        {
+            if (string.IsNullOrEmpty(e.Label))
+            {
+                e.CancelEdit = true;
+                return;
+            }
+            e.Node.Name = e.Label;
+            ArrayList oQuoteIDs = new ArrayList();
+            CollectQuoteIDs(e.Node.Nodes, oQuoteIDs);
+            foreach (Guid gQuoteID in oQuoteIDs)
+                MainForm.OnRenameProject(gQuoteID, e.Label);
+        }
+
+        private static TreeNode FindQuoteNode(TreeNodeCollection Nodes, Guid QuoteID)
+        {
+            foreach (TreeNode oNode in Nodes)
+            {
+                if (oNode.Tag is Guid && (Guid)oNode.Tag == QuoteID)
+                    return oNode;
+                TreeNode oFound = FindQuoteNode(oNode.Nodes, QuoteID);
+                if (oFound != null)
+                    return oFound;
+            }
+            return null;
+        }
+
+        private static void CollectQuoteIDs(TreeNodeCollection Nodes, ArrayList QuoteIDs)
+        {
+            foreach (TreeNode oNode in Nodes)
+            {
+                if (oNode.Tag is Guid)
+                    QuoteIDs.Add(oNode.Tag);
+                CollectQuoteIDs(oNode.Nodes, QuoteIDs);
+            }
+        }
+    }
+}
