@@ -41,6 +41,7 @@ namespace WeltaRia.ClientApplication
                 m_oVendorHost = new VendorRemoteHost(AppObject, LoginState.Authenticated, m_oProgrammingPoints);
                 m_oVendorHost.Initalize();
                 VendorRemoteHost.QuoteAction += VendorHost_QuoteAction;
+                VendorRemoteHost.ShutdownApplication += VendorHost_ShutdownApplication;
             }
         }
 
@@ -122,11 +123,18 @@ namespace WeltaRia.ClientApplication
             return false;
         }
 
+        /// <summary>The vendor's system closes the client (the host's ShutDown); the window closes on its own thread.</summary>
+        private void VendorHost_ShutdownApplication()
+        {
+            BeginInvoke(new MethodInvoker(Close));
+        }
+
         private void Form1_FormClosed(object sender, FormClosedEventArgs e)
         {
             if (m_oVendorHost != null)
             {
                 VendorRemoteHost.QuoteAction -= VendorHost_QuoteAction;
+                VendorRemoteHost.ShutdownApplication -= VendorHost_ShutdownApplication;
                 m_oVendorHost.Dispose();
             }
         }

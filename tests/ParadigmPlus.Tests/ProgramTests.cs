@@ -3,6 +3,7 @@ using System.Data.SQLite;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
+using System.Windows.Forms;
 using TormeVex;
 using TormeVex.Quotation;
 using WeltaRia;
@@ -119,7 +120,10 @@ namespace ParadigmPlus.Tests
                 oAppObject.NetworkIsAvailable = false;
                 Assert.False(oVendor.RunFunction("<QuoteInputData Action=\"GetQuoteByID\" QuoteID=\"" + Guid.NewGuid() + "\" />", out sOutput));
                 Assert.Contains("cannot be downloaded without a network connection", oVendor.RemoteErrorMessages);
-                oForm.Close();
+
+                Assert.True(oVendor.ShutDown());
+                Application.DoEvents();
+                Assert.False(oForm.Visible);
             }
         }
     }
