@@ -5,7 +5,8 @@ namespace ZALDETIA.DealerVendor
 {
     /// <summary>
     /// The dealer's vendor systems the client started for a quote (the application object's
-    /// VendorProcessList); Form1 stops them when it is done with the quote.
+    /// VendorProcessList); Form1 stops them when it is done with the quote. What starts them
+    /// (StartNeededVendors) only the copy calls, under CONFIGURATOR, so the list stays empty yet.
     /// </summary>
     public class DealerVendorProcessList : List<Process>
     {
