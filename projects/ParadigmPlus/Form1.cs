@@ -23,6 +23,7 @@ namespace WeltaRia.ClientApplication
         /// <summary>The quotes open in the window, by quote ID.</summary>
         private readonly Dictionary<Guid, CurrentQuote> m_oCQ = new Dictionary<Guid, CurrentQuote>();
         private QuoteControl m_oQuoteControl;
+        private ProjectControl projectControl1;
         private MainMenu mainMenu1;
         private MenuItem menuItemTools;
         private MenuItem menuItemSetBraberenPassword;
@@ -39,12 +40,15 @@ namespace WeltaRia.ClientApplication
             {
                 m_oVendorHost = new VendorRemoteHost(AppObject, LoginState.Authenticated, m_oProgrammingPoints);
                 m_oVendorHost.Initalize();
+                VendorRemoteHost.QuoteAction += VendorHost_QuoteAction;
+                VendorRemoteHost.ShutdownApplication += VendorHost_ShutdownApplication;
             }
         }
 
         private void InitializeComponent()
         {
             this.m_oQuoteControl = new QuoteControl();
+            this.projectControl1 = new ProjectControl(AppObject);
             this.mainMenu1 = new MainMenu();
             this.menuItemTools = new MenuItem();
             this.menuItemSetBraberenPassword = new MenuItem();
@@ -53,6 +57,9 @@ namespace WeltaRia.ClientApplication
             this.SuspendLayout();
             this.m_oQuoteControl.Dock = DockStyle.Fill;
             this.m_oQuoteControl.Name = "m_oQuoteControl";
+            this.projectControl1.Dock = DockStyle.Left;
+            this.projectControl1.Width = 250;
+            this.projectControl1.Name = "projectControl1";
             this.mainMenu1.MenuItems.Add(this.menuItemTools);
             this.menuItemTools.Text = "&Tools";
             this.menuItemTools.MenuItems.AddRange(new MenuItem[] { this.menuItemSetBraberenPassword, this.menuItemBraberenViews, this.menuItemFaxQueue });
@@ -63,6 +70,7 @@ namespace WeltaRia.ClientApplication
             this.menuItemFaxQueue.Text = "&Fax Queue...";
             this.menuItemFaxQueue.Click += new EventHandler(this.menuItemFaxQueue_Click);
             this.Controls.Add(this.m_oQuoteControl);
+            this.Controls.Add(this.projectControl1);
             this.Menu = this.mainMenu1;
             this.ClientSize = new System.Drawing.Size(1024, 700);
             this.Name = "Form1";
@@ -103,10 +111,32 @@ namespace WeltaRia.ClientApplication
             AppObject.LocalDataAccess.DeleteQuote(gQuoteID);
         }
 
+        /// <summary>
+        /// A vendor's system asks for a quote action through the remoting host: a quote it gets by
+        /// ID is loaded without the UI and handed back closed. The other actions' handlers (copy,
+        /// reopen, proposal, won/lost...) and CreateNewQuote's are in no part.
+        /// </summary>
+        private bool VendorHost_QuoteAction(QuoteInputData qid, QuoteActions action, bool SuppressUI)
+        {
+            if (action == QuoteActions.NormalGetByID)
+                return LoadQuoteNoUI(qid.QuoteID);
+            return false;
+        }
+
+        /// <summary>The vendor's system closes the client (the host's ShutDown); the window closes on its own thread.</summary>
+        private void VendorHost_ShutdownApplication()
+        {
+            BeginInvoke(new MethodInvoker(Close));
+        }
+
         private void Form1_FormClosed(object sender, FormClosedEventArgs e)
         {
             if (m_oVendorHost != null)
+            {
+                VendorRemoteHost.QuoteAction -= VendorHost_QuoteAction;
+                VendorRemoteHost.ShutdownApplication -= VendorHost_ShutdownApplication;
                 m_oVendorHost.Dispose();
+            }
         }
     }
 }
