@@ -115,7 +115,24 @@ namespace TormeVex
         Pattern,
         PatternCode,
         Program,
-        SystemDefault
+        SystemDefault,
+        Alignment,
+        ApplicationLogic,
+        Auto,
+        ByPattern,
+        Default_Value,
+        EnumValue,
+        FormulaCalculated,
+        Frontend,
+        Internal,
+        PatternLibrary,
+        PatternSolver,
+        PreviousCADValue,
+        ProgramCalculated,
+        Standards,
+        UserAnswer,
+        ValidateSpecifyPattern,
+        wpDefaultValue
     }
 
     /// <summary>

@@ -172,6 +172,7 @@ Public MustInherit Class BasePatternLibrary
         DOs
         Wide
         RabbetInside
+        DivisionOpening
     End Enum
 
     Public Enum RoundEnum

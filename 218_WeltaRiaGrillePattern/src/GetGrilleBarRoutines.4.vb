@@ -24,8 +24,8 @@ Partial Public Class GetGrilleBarRoutines
         Dim smallerRadiusSeg As New RadiusSegment(radius - halfBarThickness, centerX, centerY, 0, 6.283185F)
 
         Dim numPositions As Integer = NUM_OF_POSITIONS_IN_FULL_CIRCLE_GRILLE
-        gb.Positions = New List(Of Point)(numPositions)
-        gb.RelativeTextureCoordinates = New List(Of Point)(numPositions)
+        gb.Positions = New List(Of Windows.Point)(numPositions)
+        gb.RelativeTextureCoordinates = New List(Of Windows.Point)(numPositions)
         gb.TriangleIndices = New List(Of Integer)
 
         ' Step is 2π / 60, about 0.1047 rad (6°).
@@ -35,11 +35,11 @@ Partial Public Class GetGrilleBarRoutines
         Dim largerRadius As Double = radius + halfBarThickness
 
         ' First two points.
-        gb.Positions.Add(New Point(centerX + smallerRadius * Math.Cos(currAngle), centerY + smallerRadius * Math.Sin(currAngle)))
+        gb.Positions.Add(New Windows.Point(centerX + smallerRadius * Math.Cos(currAngle), centerY + smallerRadius * Math.Sin(currAngle)))
         ' U is 0 on the inner rim and barThickness on the outer rim.
-        gb.RelativeTextureCoordinates.Add(New Point(0, 0))
-        gb.Positions.Add(New Point(centerX + largerRadius * Math.Cos(currAngle), centerY + largerRadius * Math.Sin(currAngle)))
-        gb.RelativeTextureCoordinates.Add(New Point(barThickness, 0))
+        gb.RelativeTextureCoordinates.Add(New Windows.Point(0, 0))
+        gb.Positions.Add(New Windows.Point(centerX + largerRadius * Math.Cos(currAngle), centerY + largerRadius * Math.Sin(currAngle)))
+        gb.RelativeTextureCoordinates.Add(New Windows.Point(barThickness, 0))
         currAngle += angle
 
         ' V along each rim is the turned fraction times that rim's circumference. Example: radius
@@ -49,10 +49,10 @@ Partial Public Class GetGrilleBarRoutines
         Dim largerCircumference As Double = 6.283185958862305 * largerRadius
 
         For i As Integer = 1 To numPositions
-            gb.Positions.Add(New Point(centerX + smallerRadius * Math.Cos(currAngle), centerY + smallerRadius * Math.Sin(currAngle)))
-            gb.RelativeTextureCoordinates.Add(New Point(0, i / numPositions * smallerCircumference))
-            gb.Positions.Add(New Point(centerX + largerRadius * Math.Cos(currAngle), centerY + largerRadius * Math.Sin(currAngle)))
-            gb.RelativeTextureCoordinates.Add(New Point(barThickness, i / numPositions * largerCircumference))
+            gb.Positions.Add(New Windows.Point(centerX + smallerRadius * Math.Cos(currAngle), centerY + smallerRadius * Math.Sin(currAngle)))
+            gb.RelativeTextureCoordinates.Add(New Windows.Point(0, i / numPositions * smallerCircumference))
+            gb.Positions.Add(New Windows.Point(centerX + largerRadius * Math.Cos(currAngle), centerY + largerRadius * Math.Sin(currAngle)))
+            gb.RelativeTextureCoordinates.Add(New Windows.Point(barThickness, i / numPositions * largerCircumference))
 
             If angle > 0 Then
                 ' Count-4 and Count-3 are the previous inner and outer points, Count-2 and Count-1
@@ -239,8 +239,8 @@ Partial Public Class GetGrilleBarRoutines
         ' and 1 are the smaller and larger rim at the first end. Texture U runs from 0 on the
         ' smaller rim to the rim gap on the larger; V is arc length.
         Dim NUM_OF_POSITIONS As Integer = NUM_OF_POSITIONS_IN_RADIUS_GRILLE
-        grilleBar.Positions = New List(Of Point)(NUM_OF_POSITIONS * 2)
-        grilleBar.RelativeTextureCoordinates = New List(Of Point)(NUM_OF_POSITIONS * 2)
+        grilleBar.Positions = New List(Of Windows.Point)(NUM_OF_POSITIONS * 2)
+        grilleBar.RelativeTextureCoordinates = New List(Of Windows.Point)(NUM_OF_POSITIONS * 2)
         grilleBar.TriangleIndices = New List(Of Integer)
 
         Dim currLargerAngle As Double = largerRadius.StartAngle
@@ -260,9 +260,9 @@ Partial Public Class GetGrilleBarRoutines
             segLengthSmall *= -1
         End If
 
-        Dim smallPoint As New Point(smallerRadius.CenterX + smallerRadius.Radius * Math.Cos(currSmallAngle), _
+        Dim smallPoint As New Windows.Point(smallerRadius.CenterX + smallerRadius.Radius * Math.Cos(currSmallAngle), _
                                     smallerRadius.CenterY + smallerRadius.Radius * Math.Sin(currSmallAngle))
-        Dim largePoint As New Point(largerRadius.CenterX + largerRadius.Radius * Math.Cos(currLargerAngle), _
+        Dim largePoint As New Windows.Point(largerRadius.CenterX + largerRadius.Radius * Math.Cos(currLargerAngle), _
                                     largerRadius.CenterY + largerRadius.Radius * Math.Sin(currLargerAngle))
 
         ' The start point of a radius segment may not be the smaller of the 2 radii,
@@ -273,9 +273,9 @@ Partial Public Class GetGrilleBarRoutines
         Dim largePointIndex As Integer = 1
 
         grilleBar.Positions.Add(smallPoint)
-        grilleBar.RelativeTextureCoordinates.Add(New Point(0, 0))
+        grilleBar.RelativeTextureCoordinates.Add(New Windows.Point(0, 0))
         grilleBar.Positions.Add(largePoint)
-        grilleBar.RelativeTextureCoordinates.Add(New Point(largerRadius.Radius - smallerRadius.Radius, 0))
+        grilleBar.RelativeTextureCoordinates.Add(New Windows.Point(largerRadius.Radius - smallerRadius.Radius, 0))
 
         ' V at step i is i/30 of the rim's arc length r·|sweep|. Example: radius 10 with sweep 1.5
         ' gives 15, so step 10 gets 5.
@@ -287,12 +287,12 @@ Partial Public Class GetGrilleBarRoutines
             currSmallAngle += segLengthSmall
             currLargerAngle += segLengthLarger
 
-            grilleBar.Positions.Add(New Point(smallerRadius.CenterX + smallerRadius.Radius * Math.Cos(currSmallAngle), _
+            grilleBar.Positions.Add(New Windows.Point(smallerRadius.CenterX + smallerRadius.Radius * Math.Cos(currSmallAngle), _
                                           smallerRadius.CenterY + smallerRadius.Radius * Math.Sin(currSmallAngle)))
-            grilleBar.RelativeTextureCoordinates.Add(New Point(0, i / NUM_OF_POSITIONS * defSmallWidth))
-            grilleBar.Positions.Add(New Point(largerRadius.CenterX + largerRadius.Radius * Math.Cos(currLargerAngle), _
+            grilleBar.RelativeTextureCoordinates.Add(New Windows.Point(0, i / NUM_OF_POSITIONS * defSmallWidth))
+            grilleBar.Positions.Add(New Windows.Point(largerRadius.CenterX + largerRadius.Radius * Math.Cos(currLargerAngle), _
                                               largerRadius.CenterY + largerRadius.Radius * Math.Sin(currLargerAngle)))
-            grilleBar.RelativeTextureCoordinates.Add(New Point(largerRadius.Radius - smallerRadius.Radius, i / NUM_OF_POSITIONS * defLargeWidth))
+            grilleBar.RelativeTextureCoordinates.Add(New Windows.Point(largerRadius.Radius - smallerRadius.Radius, i / NUM_OF_POSITIONS * defLargeWidth))
             ' Count-4 and Count-3 are the previous smaller and larger points, Count-2 and Count-1
             ' the current ones. Both index orders below cover that same quad, with opposite
             ' winding.
@@ -320,8 +320,8 @@ Partial Public Class GetGrilleBarRoutines
         ' below.
         Dim smallStart As Integer = grilleBar.Positions.Count - 2
         Dim largeStart As Integer = grilleBar.Positions.Count - 1
-        Dim smallStartPoint As Point = grilleBar.Positions(smallStart)
-        Dim largeStartPoint As Point = grilleBar.Positions(largeStart)
+        Dim smallStartPoint As Windows.Point = grilleBar.Positions(smallStart)
+        Dim largeStartPoint As Windows.Point = grilleBar.Positions(largeStart)
 
         ' Each intersection is classified by which bar-end corner its start lies within tolerance
         ' of, and only then by its end. The first match wins. A segment near no corner adds
@@ -344,13 +344,13 @@ Partial Public Class GetGrilleBarRoutines
                     End If
                 Else
                     ' End is an inset point.
-                    Dim endTolPoint As New Point((largePoint.X + smallPoint.X) / 2, (largePoint.Y + smallPoint.Y) / 2)
+                    Dim endTolPoint As New Windows.Point((largePoint.X + smallPoint.X) / 2, (largePoint.Y + smallPoint.Y) / 2)
                     If seg.SegmentType = SegmentTypes.RadiusSegment Then
                         'Add Start on Small Radius, End is somewhere in middle(indeterminate)
                         AddRadiusGrilleBarRadiusIntersection(grilleBar, smallPoint, endTolPoint, smallPointIndex, -1, CType(seg, RadiusSegment))
                     ElseIf seg.SegmentType = SegmentTypes.LineSegment Then
                         'Add Start on Small Radius, End is somewhere in middle
-                        AddRadiusGrilleBarLineIntersection(grilleBar, smallPoint, endTolPoint, smallPointIndex, -1, New Point(endPoint.X, endPoint.Y))
+                        AddRadiusGrilleBarLineIntersection(grilleBar, smallPoint, endTolPoint, smallPointIndex, -1, New Windows.Point(endPoint.X, endPoint.Y))
                     End If
                 End If
             ElseIf Geometry.Distance(startPoint, smallStartPoint) < tolerance Then
@@ -362,13 +362,13 @@ Partial Public Class GetGrilleBarRoutines
                     End If
                 Else
                     ' End is an inset point.
-                    Dim endTolPoint As New Point((largeStartPoint.X + smallStartPoint.X) / 2, (largeStartPoint.Y + smallStartPoint.Y) / 2)
+                    Dim endTolPoint As New Windows.Point((largeStartPoint.X + smallStartPoint.X) / 2, (largeStartPoint.Y + smallStartPoint.Y) / 2)
                     If seg.SegmentType = SegmentTypes.RadiusSegment Then
                         'Add Start on Small Radius, End is somewhere in middle(indeterminate)
                         AddRadiusGrilleBarRadiusIntersection(grilleBar, smallStartPoint, endTolPoint, smallStart, -1, CType(seg, RadiusSegment))
                     ElseIf seg.SegmentType = SegmentTypes.LineSegment Then
                         'Add Start on Small Radius, End is somewhere in middle
-                        AddRadiusGrilleBarLineIntersection(grilleBar, smallStartPoint, endTolPoint, smallStart, -1, New Point(endPoint.X, endPoint.Y))
+                        AddRadiusGrilleBarLineIntersection(grilleBar, smallStartPoint, endTolPoint, smallStart, -1, New Windows.Point(endPoint.X, endPoint.Y))
                     End If
                 End If
             ElseIf Geometry.Distance(startPoint, largePoint) < tolerance Then
@@ -380,13 +380,13 @@ Partial Public Class GetGrilleBarRoutines
                     End If
                 Else
                     ' End is an inset point.
-                    Dim endTolPoint As New Point((largePoint.X + smallPoint.X) / 2, (largePoint.Y + smallPoint.Y) / 2)
+                    Dim endTolPoint As New Windows.Point((largePoint.X + smallPoint.X) / 2, (largePoint.Y + smallPoint.Y) / 2)
                     If seg.SegmentType = SegmentTypes.RadiusSegment Then
                         'Add Start on Large Radius, End is somewhere in middle(indeterminate)
                         AddRadiusGrilleBarRadiusIntersection(grilleBar, largePoint, endTolPoint, largePointIndex, -1, CType(seg, RadiusSegment))
                     ElseIf seg.SegmentType = SegmentTypes.LineSegment Then
                         'Add Start on Large Radius, End is somewhere in middle
-                        AddRadiusGrilleBarLineIntersection(grilleBar, largePoint, endTolPoint, largePointIndex, -1, New Point(endPoint.X, endPoint.Y))
+                        AddRadiusGrilleBarLineIntersection(grilleBar, largePoint, endTolPoint, largePointIndex, -1, New Windows.Point(endPoint.X, endPoint.Y))
                     End If
                 End If
             ElseIf Geometry.Distance(startPoint, largeStartPoint) < tolerance Then
@@ -398,13 +398,13 @@ Partial Public Class GetGrilleBarRoutines
                     End If
                 Else
                     ' End is an inset point.
-                    Dim endTolPoint As New Point((largeStartPoint.X + smallStartPoint.X) / 2, (largeStartPoint.Y + smallStartPoint.Y) / 2)
+                    Dim endTolPoint As New Windows.Point((largeStartPoint.X + smallStartPoint.X) / 2, (largeStartPoint.Y + smallStartPoint.Y) / 2)
                     If seg.SegmentType = SegmentTypes.RadiusSegment Then
                         'Add Start on Large Radius, End is somewhere in middle(indeterminate)
                         AddRadiusGrilleBarRadiusIntersection(grilleBar, largeStartPoint, endTolPoint, largeStart, -1, CType(seg, RadiusSegment))
                     ElseIf seg.SegmentType = SegmentTypes.LineSegment Then
                         'Add Start on Large Radius, End is somewhere in middle
-                        AddRadiusGrilleBarLineIntersection(grilleBar, largeStartPoint, endTolPoint, largeStart, -1, New Point(endPoint.X, endPoint.Y))
+                        AddRadiusGrilleBarLineIntersection(grilleBar, largeStartPoint, endTolPoint, largeStart, -1, New Windows.Point(endPoint.X, endPoint.Y))
                     End If
 
                 End If
@@ -412,48 +412,48 @@ Partial Public Class GetGrilleBarRoutines
                 If Geometry.Distance(startPoint, largePoint) > tolerance Then
                     If seg.SegmentType = SegmentTypes.RadiusSegment Then
                         'Add Start in Middle(Indeterminate), End on SmallRadius
-                        Dim startTolPoint As New Point((largePoint.X + smallPoint.X) / 2, (largePoint.Y + smallPoint.Y) / 2)
+                        Dim startTolPoint As New Windows.Point((largePoint.X + smallPoint.X) / 2, (largePoint.Y + smallPoint.Y) / 2)
                         AddRadiusGrilleBarRadiusIntersection(grilleBar, startTolPoint, smallPoint, -1, smallPointIndex, CType(seg, RadiusSegment))
                     ElseIf seg.SegmentType = SegmentTypes.LineSegment Then
                         'Add Start in Middle , End on Small Radius
-                        Dim startTolPoint As New Point((largePoint.X + smallPoint.X) / 2, (largePoint.Y + smallPoint.Y) / 2)
-                        AddRadiusGrilleBarLineIntersection(grilleBar, startTolPoint, smallPoint, -1, smallPointIndex, New Point(startPoint.X, startPoint.Y))
+                        Dim startTolPoint As New Windows.Point((largePoint.X + smallPoint.X) / 2, (largePoint.Y + smallPoint.Y) / 2)
+                        AddRadiusGrilleBarLineIntersection(grilleBar, startTolPoint, smallPoint, -1, smallPointIndex, New Windows.Point(startPoint.X, startPoint.Y))
                     End If
                 End If
             ElseIf Geometry.Distance(endPoint, smallStartPoint) < tolerance Then
                 If Geometry.Distance(startPoint, largeStartPoint) > tolerance Then
                     If seg.SegmentType = SegmentTypes.RadiusSegment Then
                         'Add Start in Middle(Indeterminate), End on SmallRadius
-                        Dim startTolPoint As New Point((largeStartPoint.X + smallStartPoint.X) / 2, (largeStartPoint.Y + smallStartPoint.Y) / 2)
+                        Dim startTolPoint As New Windows.Point((largeStartPoint.X + smallStartPoint.X) / 2, (largeStartPoint.Y + smallStartPoint.Y) / 2)
                         AddRadiusGrilleBarRadiusIntersection(grilleBar, startTolPoint, smallStartPoint, -1, smallStart, CType(seg, RadiusSegment))
                     ElseIf seg.SegmentType = SegmentTypes.LineSegment Then
                         'Add Start in Middle , End on Small Radius
-                        Dim startTolPoint As New Point((largeStartPoint.X + smallStartPoint.X) / 2, (largeStartPoint.Y + smallStartPoint.Y) / 2)
-                        AddRadiusGrilleBarLineIntersection(grilleBar, startTolPoint, smallStartPoint, -1, smallStart, New Point(startPoint.X, startPoint.Y))
+                        Dim startTolPoint As New Windows.Point((largeStartPoint.X + smallStartPoint.X) / 2, (largeStartPoint.Y + smallStartPoint.Y) / 2)
+                        AddRadiusGrilleBarLineIntersection(grilleBar, startTolPoint, smallStartPoint, -1, smallStart, New Windows.Point(startPoint.X, startPoint.Y))
                     End If
                 End If
             ElseIf Geometry.Distance(endPoint, largePoint) < tolerance Then
                 If Geometry.Distance(startPoint, smallPoint) > tolerance Then
                     If seg.SegmentType = SegmentTypes.RadiusSegment Then
                         'Add Start in Middle(Indeterminate), End on Large Radius
-                        Dim startTolPoint As New Point((smallPoint.X + largePoint.X) / 2, (smallPoint.Y + largePoint.Y) / 2)
+                        Dim startTolPoint As New Windows.Point((smallPoint.X + largePoint.X) / 2, (smallPoint.Y + largePoint.Y) / 2)
                         AddRadiusGrilleBarRadiusIntersection(grilleBar, startTolPoint, largePoint, -1, largePointIndex, CType(seg, RadiusSegment))
                     ElseIf seg.SegmentType = SegmentTypes.LineSegment Then
                         'Add Start in Middle , End on Large Radius
-                        Dim startTolPoint As New Point((smallPoint.X + largePoint.X) / 2, (smallPoint.Y + largePoint.Y) / 2)
-                        AddRadiusGrilleBarLineIntersection(grilleBar, startTolPoint, largePoint, -1, largePointIndex, New Point(startPoint.X, startPoint.Y))
+                        Dim startTolPoint As New Windows.Point((smallPoint.X + largePoint.X) / 2, (smallPoint.Y + largePoint.Y) / 2)
+                        AddRadiusGrilleBarLineIntersection(grilleBar, startTolPoint, largePoint, -1, largePointIndex, New Windows.Point(startPoint.X, startPoint.Y))
                     End If
                 End If
             ElseIf Geometry.Distance(endPoint, largeStartPoint) < tolerance Then
                 If Geometry.Distance(startPoint, smallStartPoint) > tolerance Then
                     If seg.SegmentType = SegmentTypes.RadiusSegment Then
                         'Add Start in Middle(Indeterminate), End on Large Radius
-                        Dim startTolPoint As New Point((smallStartPoint.X + largeStartPoint.X) / 2, (smallStartPoint.Y + largeStartPoint.Y) / 2)
+                        Dim startTolPoint As New Windows.Point((smallStartPoint.X + largeStartPoint.X) / 2, (smallStartPoint.Y + largeStartPoint.Y) / 2)
                         AddRadiusGrilleBarRadiusIntersection(grilleBar, startTolPoint, largeStartPoint, -1, largeStart, CType(seg, RadiusSegment))
                     ElseIf seg.SegmentType = SegmentTypes.LineSegment Then
                         'Add Start in Middle , End on Large Radius
-                        Dim startTolPoint As New Point((smallStartPoint.X + largeStartPoint.X) / 2, (smallStartPoint.Y + largeStartPoint.Y) / 2)
-                        AddRadiusGrilleBarLineIntersection(grilleBar, startTolPoint, largeStartPoint, -1, largeStart, New Point(startPoint.X, startPoint.Y))
+                        Dim startTolPoint As New Windows.Point((smallStartPoint.X + largeStartPoint.X) / 2, (smallStartPoint.Y + largeStartPoint.Y) / 2)
+                        AddRadiusGrilleBarLineIntersection(grilleBar, startTolPoint, largeStartPoint, -1, largeStart, New Windows.Point(startPoint.X, startPoint.Y))
                     End If
                 End If
             End If
@@ -466,14 +466,14 @@ Partial Public Class GetGrilleBarRoutines
     ''' position is reused. All appended points share one texture coordinate.
     ''' </summary>
     Private Shared Sub AddRadiusGrilleBarLineIntersection(ByVal grilleBar As GrilleBar, _
-                                                          ByVal connectionPointStart As Point, _
-                                                          ByVal connectionPointEnd As Point, _
+                                                          ByVal connectionPointStart As Windows.Point, _
+                                                          ByVal connectionPointEnd As Windows.Point, _
                                                           ByVal connectionPointStartIndex As Integer, _
                                                           ByVal connectionPointEndIndex As Integer, _
-                                                          ByVal newPoint As Point)
+                                                          ByVal newPoint As Windows.Point)
 
         ' *** Determine a grill texture coordinate for the line segment.
-        Dim grilleTextureCoordinate As Point
+        Dim grilleTextureCoordinate As Windows.Point
         If connectionPointStartIndex >= 0 Then
             ' Use the existing coord so that normally we don't have
             ' to calculate what the texture coordinate should be.
@@ -483,12 +483,12 @@ Partial Public Class GetGrilleBarRoutines
             grilleTextureCoordinate = grilleBar.RelativeTextureCoordinates(connectionPointEndIndex)
         Else
             ' We will just use 0,0.
-            grilleTextureCoordinate = New Point(0, 0)
+            grilleTextureCoordinate = New Windows.Point(0, 0)
         End If
 
 
         ' *** Built triangle.
-        Dim tempPoints As New List(Of Point)(3)
+        Dim tempPoints As New List(Of Windows.Point)(3)
         Dim tempIndices As New List(Of Integer)(3)
 
         ' Start point, connection.
@@ -536,14 +536,14 @@ Partial Public Class GetGrilleBarRoutines
     ''' non-negative index reuses the existing position.
     ''' </summary>
     Private Shared Sub AddRadiusGrilleBarRadiusIntersection(ByVal grilleBar As GrilleBar, _
-                                                            ByVal connectionPointStart As Point, _
-                                                            ByVal connectionPointEnd As Point, _
+                                                            ByVal connectionPointStart As Windows.Point, _
+                                                            ByVal connectionPointEnd As Windows.Point, _
                                                             ByVal connectionPointStartIndex As Integer, _
                                                             ByVal connectionPointEndIndex As Integer, _
                                                             ByVal intersectSegment As RadiusSegment)
 
         ' *** Build list of points.
-        Dim points As New List(Of Point)(7)
+        Dim points As New List(Of Windows.Point)(7)
 
         ' Start point, connection.
         If connectionPointStartIndex < 0 Then
@@ -552,7 +552,7 @@ Partial Public Class GetGrilleBarRoutines
         End If
 
         ' Get middle intermediate points.
-        Dim newPoints As List(Of Point) = GetPointsForRadiusGrilleBarRadiusIntersection(intersectSegment, connectionPointStartIndex < 0, connectionPointEndIndex < 0)
+        Dim newPoints As List(Of Windows.Point) = GetPointsForRadiusGrilleBarRadiusIntersection(intersectSegment, connectionPointStartIndex < 0, connectionPointEndIndex < 0)
         ' At most seven points: start, up to five arc points, and end.
         points.AddRange(newPoints)
 
@@ -604,7 +604,7 @@ Partial Public Class GetGrilleBarRoutines
 
         ' *** Add triangle.
         ' Arbitrary decision to break texture coordinates along intermediate points.
-        Dim grilleTextureCoordinate As Point
+        Dim grilleTextureCoordinate As Windows.Point
         ' Every position this fan appends shares one texture coordinate. It comes from the start
         ' connection if that is already in the bar, else the end connection, else (0,0).
         If connectionPointStartIndex >= 0 Then
@@ -616,7 +616,7 @@ Partial Public Class GetGrilleBarRoutines
             grilleTextureCoordinate = grilleBar.RelativeTextureCoordinates(connectionPointEndIndex)
         Else
             ' We will just use 0,0.
-            grilleTextureCoordinate = New Point(0, 0)
+            grilleTextureCoordinate = New Windows.Point(0, 0)
         End If
 
         ' Start point.
@@ -645,8 +645,8 @@ Partial Public Class GetGrilleBarRoutines
     ''' </summary>
     Private Shared Function GetPointsForRadiusGrilleBarRadiusIntersection(ByVal radiusSegment As RadiusSegment, _
                                                                           ByVal includeStart As Boolean, _
-                                                                          ByVal includeEnd As Boolean) As List(Of Point)
-        Dim points As New List(Of Point)
+                                                                          ByVal includeEnd As Boolean) As List(Of Windows.Point)
+        Dim points As New List(Of Windows.Point)
         Dim NUM_OF_INTERMEDIATE_POINTS As Integer = 3
         ' Walks from the arc's end angle back to StartAngle in quarter sweeps. Example: start 0
         ' with sweep 1.0 gives 1.0 (only with includeStart), then 0.75, 0.5 and 0.25, then 0 (only
@@ -656,17 +656,17 @@ Partial Public Class GetGrilleBarRoutines
 
         Dim i As Integer
         If includeStart Then
-            points.Add(New Point(radiusSegment.CenterX + radiusSegment.Radius * Math.Cos(currAngle), _
+            points.Add(New Windows.Point(radiusSegment.CenterX + radiusSegment.Radius * Math.Cos(currAngle), _
                                  radiusSegment.CenterY + radiusSegment.Radius * Math.Sin(currAngle)))
         End If
         currAngle += segLength
         For i = 0 To NUM_OF_INTERMEDIATE_POINTS - 1
-            points.Add(New Point(radiusSegment.CenterX + radiusSegment.Radius * Math.Cos(currAngle), _
+            points.Add(New Windows.Point(radiusSegment.CenterX + radiusSegment.Radius * Math.Cos(currAngle), _
                                  radiusSegment.CenterY + radiusSegment.Radius * Math.Sin(currAngle)))
             currAngle += segLength
         Next
         If includeEnd Then
-            points.Add(New Point(radiusSegment.CenterX + radiusSegment.Radius * Math.Cos(currAngle), _
+            points.Add(New Windows.Point(radiusSegment.CenterX + radiusSegment.Radius * Math.Cos(currAngle), _
                                  radiusSegment.CenterY + radiusSegment.Radius * Math.Sin(currAngle)))
         End If
 

@@ -121,7 +121,7 @@ Partial Public Class GetGrilleBarRoutines
         ' When the bar clears the edge, its angle is a fixed offset plus the rise angle of the
         ' point on the arc.
         angle = 0.12217304763960307 + Atan2(Abs(centerY - pointY), radius)
-        sprGrilleBarRight = GetRadiusGrilleBar(glass, pointX - b, centerY, radius, angle, 0, barThickness, False, baseBar)
+        sprGrilleBarRight = GetRadiusGrilleBar(glass, pointX - b, centerY, radius, CSng(angle), 0, barThickness, False, baseBar)
       End If
       If Not sprGrilleBarRight Is Nothing Then
         alResult.Add(sprGrilleBarRight)
@@ -192,7 +192,7 @@ Partial Public Class GetGrilleBarRoutines
       Else
         ' Mirror of the right-hand angle: the two constants add up to pi.
         angle = 3.01941960595019 - Atan2(Abs(centerY - pointY), radius)
-        sprGrilleBarLeft = GetRadiusGrilleBar(glass, pointX + b, centerY, radius, angle, 0, barThickness, True, baseBar)
+        sprGrilleBarLeft = GetRadiusGrilleBar(glass, pointX + b, centerY, radius, CSng(angle), 0, barThickness, True, baseBar)
       End If
       If Not sprGrilleBarLeft Is Nothing Then
         alResult.Add(sprGrilleBarLeft)

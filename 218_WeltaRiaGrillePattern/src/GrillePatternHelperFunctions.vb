@@ -329,7 +329,7 @@ Public Class GrillePatternHelperFunctions
         End If
 
         ' Test if the question is a Boolean or String
-        Select Case oQuestion.QuestionType
+        Select Case CInt(oQuestion.QuestionType)
             ' Only question types 0 and 3 are processed; any other type is left untouched.
             Case 0, 3 ' questiontype.boolean| QuestionType.string
 

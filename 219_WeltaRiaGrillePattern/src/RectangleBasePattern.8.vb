@@ -69,7 +69,7 @@ Partial Public MustInherit Class RectangleBasePattern
         ' With DivisionOpening, the entered count is one lower than the number of lites.
         ' Incrementing it makes the arrays below hold one slot per entered bar: Number Wide 3
         ' gives 3 bars here instead of 2.
-        If joinery.WideHighReference = WeltaRia.BasePatternLibrary.WideHighReference.DivisionOpening Then
+        If joinery.WideHighReference = BasePatternLibrary.WideHighReference.DivisionOpening Then
             NumWide += 1
             NumHigh += 1
         End If

@@ -474,7 +474,7 @@ Partial Public MustInherit Class LadderBasePattern
         oglass.Questions("Corner DLO").SetCurrentStringValueAndAnsweredBy(FormatWithDecimal(oglass.Questions("Corner DLO").CurrentFloatValue, JoineryI.RoundCornerDLOTol, 1), AnsweredBy.System)
     End Sub
 
-    Private Sub SetLadderCount(ByVal oglass As Glass, ByRef LadderCount As LadderBasePattern.LadderSegs)
+    Private Sub SetLadderCount(ByVal oglass As Glass, Optional ByRef LadderCount As LadderBasePattern.LadderSegs = Nothing)
         Dim JoineryI As JoineryInfoLadder = Me.GetJoineryTypeForPatternLadder(oglass)
         Dim q As Question
         ' LadderCount is ByRef, so a new instance made here is handed back to the caller.

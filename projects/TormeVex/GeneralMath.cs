@@ -4,7 +4,7 @@ using System.Globalization;
 namespace TormeVex
 {
     /// <summary>Arithmetic on the measurements users type.</summary>
-    public static class GeneralMath
+    public static partial class GeneralMath
     {
         /// <summary>
         /// Which way Round moves a value that is not a whole multiple of its tolerance: Nearest

@@ -4,7 +4,7 @@ using System.Drawing;
 namespace TormeVex
 {
     /// <summary>Plane geometry helpers of the drawing and grille code.</summary>
-    public static class Geometry
+    public static partial class Geometry
     {
         /// <summary>The straight-line distance between two points.</summary>
         public static double Distance(PointF Point1, PointF Point2)

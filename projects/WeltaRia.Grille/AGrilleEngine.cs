@@ -6,7 +6,7 @@ namespace WeltaRia.Grille
     /// The grille engine's steps, one for each pane to fill, and the position the wizard's
     /// buttons move through. The engine that derives from it lays the steps out.
     /// </summary>
-    public abstract class AGrilleEngine : WeltaRia.AVSAObject
+    public abstract partial class AGrilleEngine : WeltaRia.AVSAObject
     {
         private int currentIndex;
 

@@ -6,6 +6,12 @@ namespace WeltaRia
         public AWindow window { get; set; }
         public AGrilleApp Grilleapp { get; set; }
 
+        /// <summary>The connection points picked for the pattern in the grille wizard.</summary>
+        public System.Collections.Generic.List<Point> SelectedConnectionPoints { get; set; } = new System.Collections.Generic.List<Point>();
+
+        /// <summary>The primes the pattern draws (its bars, its image).</summary>
+        public ZALDETIA.Controls.RenderControl.Primes.PrimeContainer oPC { get; set; } = new ZALDETIA.Controls.RenderControl.Primes.PrimeContainer();
+
         /// <summary>The grille engine of that window, or null.</summary>
         public WeltaRia.Grille.AGrilleEngine grilleEngine => window?.GrilleEngine;
 

@@ -11,11 +11,11 @@ namespace WeltaRia
     /// A window of a product selection: its question groups, its panes and its grille
     /// application and pattern.
     /// </summary>
-    public abstract class AWindow : AVSAObject, IMulled
+    public abstract partial class AWindow : AVSAObject, IMulled
     {
         public Guid ID { get; set; } = Guid.NewGuid();
         public QuestionGroupList QuestionGroups { get; set; } = new QuestionGroupList();
-        public List<Glass> glass { get; } = new List<Glass>();
+        public List<Glass> glass { get; set; } = new List<Glass>();
         public AGrilleApp Grilleapp { get; set; }
         public AGrillePattern Grillepattern { get; set; }
         public GrilleAppList AllGrilleApps { get; set; } = new GrilleAppList();

@@ -2,7 +2,7 @@ using System.Collections.Generic;
 
 namespace WeltaRia
 {
-    public class AnswerList : List<Answer> {
+    public partial class AnswerList : List<Answer> {
 
         /// <summary>The answer of the integer ID; null when none has it.</summary>
         public AnswerInt AnswerWithID(int id)

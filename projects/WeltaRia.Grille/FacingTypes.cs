@@ -45,6 +45,25 @@ namespace WeltaRia
         Top,
         ViewedFromInside,
         Exterior,
-        Undefined
+        Undefined,
+        BarrelLeft,
+        Center,
+        DirectionLess,
+        FacingDown,
+        FacingUp,
+        Facing_Left_90_Down,
+        Facing_Right_90_Up,
+        Interior,
+        Inward,
+        LeftFacing,
+        NoFace,
+        Outward,
+        RightFacing,
+        Up,
+        knLeftFacing,
+        knOutsideFacing,
+        knRightFacing,
+        wpLeft,
+        wpRight
     }
 }

@@ -12,9 +12,9 @@ namespace WeltaRia
 
         public QuestionList Questions { get; set; } = new QuestionList();
 
-        public SegmentList GlassSegments { get; } = new SegmentList();
+        public SegmentList GlassSegments { get; set; } = new SegmentList();
 
-        public SegmentList DOSegments { get; } = new SegmentList();
+        public SegmentList DOSegments { get; set; } = new SegmentList();
 
         public float StartX { get; set; }
         public float StartY { get; set; }

@@ -1,5 +1,4 @@
 using System.Collections.Generic;
-using System.Windows;
 
 namespace WeltaRia
 {
@@ -15,8 +14,8 @@ namespace WeltaRia
         public GrilleBarFillType FillType { get; set; }
 
         /// <summary>The bar as a mesh: its corner positions, their texture coordinates and the triangles over them.</summary>
-        public List<Point> Positions { get; set; }
-        public List<Point> RelativeTextureCoordinates { get; set; }
+        public List<System.Windows.Point> Positions { get; set; }
+        public List<System.Windows.Point> RelativeTextureCoordinates { get; set; }
         public List<int> TriangleIndices { get; set; }
     }
 }

@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>A segment of a unit's outline: a line or an arc.</summary>
-    public interface ISegment
+    public partial interface ISegment
     {
         SegmentTypes SegmentType { get; }
         Point GetStartPoint();

@@ -2,7 +2,7 @@ using System;
 
 namespace WeltaRia
 {
-    public class LineSegment : ISegment
+    public partial class LineSegment : ISegment
     {
         public float StartX { get; set; }
         public float StartY { get; set; }

@@ -11,6 +11,12 @@ namespace WeltaRia
             AnsweredBy = answeredBy;
         }
 
+        /// <summary>Selects the answer, as answered by default (coded).</summary>
+        public void SetCurrentAnswerAndAnsweredBy(Answer answer)
+        {
+            SetCurrentAnswerAndAnsweredBy(answer, AnsweredBy.Default);
+        }
+
         /// <summary>Sets the text value and records who answered.</summary>
         public void SetCurrentStringValueAndAnsweredBy(string Value, AnsweredBy answeredBy)
         {

@@ -141,6 +141,10 @@ namespace WeltaRia
         CustomList,
         SingleChoice,
         SingleNumber,
-        StandardList
+        StandardList,
+        Alpha,
+        IntegerDropDown,
+        PullDown,
+        SimpleString
     }
 }

@@ -10,6 +10,7 @@ namespace WeltaRia
         public float CenterY { get; set; }
         public float StartAngle { get; set; }
         public float EndAngle { get; set; }
+        public int Index { get; set; }
 
         public RadiusSegment()
         {
@@ -24,7 +25,7 @@ namespace WeltaRia
             this.EndAngle = EndAngle;
         }
 
-        // The arc runs from StartAngle to EndAngle, in degrees, around its center.
+        // The arc runs from StartAngle (radians) through the sweep EndAngle around its center; a negative sweep runs clockwise.
         public SegmentTypes SegmentType
         {
             get { return SegmentTypes.Radius; }
@@ -37,18 +38,17 @@ namespace WeltaRia
 
         public Point GetEndPoint()
         {
-            return PointAt(EndAngle);
+            return PointAt(StartAngle + EndAngle);
         }
 
-        private Point PointAt(float Degrees)
+        private Point PointAt(double radians)
         {
-            double radians = Degrees * Math.PI / 180;
             return new Point((float)(CenterX + Radius * Math.Cos(radians)), (float)(CenterY + Radius * Math.Sin(radians)));
         }
 
         public float Length
         {
-            get { return (float)(Radius * Math.Abs(EndAngle - StartAngle) * Math.PI / 180); }
+            get { return (float)(Radius * Math.Abs(EndAngle)); }
         }
 
         /// <summary>A copy of the segment.</summary>

@@ -3,7 +3,7 @@ using System.Collections;
 namespace WeltaRia
 {
     /// <summary>An outline, as line and radius segments in drawing order.</summary>
-    public class SegmentList : ArrayList
+    public partial class SegmentList : ArrayList
     {
         public void AddLineSegment(float StartX, float StartY, float EndX, float EndY)
         {

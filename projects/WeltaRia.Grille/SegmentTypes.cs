@@ -23,6 +23,15 @@ namespace WeltaRia
         RadiusSegmentType = Radius,
         RadSeg = Radius,
         Segment_Radius = Radius,
-        stRadius = Radius
+        stRadius = Radius,
+        ArcSegmentType = Radius,
+        Circular,
+        Frame,
+        SegmentRadius = Radius,
+        eRake,
+        knArcSegment = Radius,
+        knLineSegment = Line,
+        lsoArcSegment = Radius,
+        wpSegRadius = Radius
     }
 }

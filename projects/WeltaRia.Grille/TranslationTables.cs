@@ -145,6 +145,7 @@ namespace WeltaRia
         eWDATranslations,
         CustomDescriptionAttributes,
         StandardPKLibraryMessages,
-        UserSpecifiedLabels
+        UserSpecifiedLabels,
+        DisplayMessages
     }
 }

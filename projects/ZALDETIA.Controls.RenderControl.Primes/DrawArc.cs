@@ -7,7 +7,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     /// An arc of a circle, running counter-clockwise from StartAngle to EndAngle (degrees from
     /// the +x axis). (X1,Y1) is its start point and (X2,Y2) its end point.
     /// </summary>
-    public class DrawArc : ADrawItems
+    public partial class DrawArc : ADrawItems
     {
         public float CenterX;
         public float CenterY;

@@ -6,7 +6,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     /// <summary>
     /// A straight line from (X1,Y1) to (X2,Y2).
     /// </summary>
-    public class DrawLine : ADrawItems
+    public partial class DrawLine : ADrawItems
     {
         public float X1;
         public float Y1;

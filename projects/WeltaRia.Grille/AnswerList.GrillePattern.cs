@@ -1,0 +1,17 @@
+namespace WeltaRia
+{
+    public partial class AnswerList
+    {
+        /// <summary>A yes/no question's answer "True" or "False".</summary>
+        public Answer this[bool BackendName]
+        {
+            get { return this[BackendName ? "True" : "False"]; }
+        }
+
+        /// <summary>A count question's answer named by the count ("3").</summary>
+        public Answer this[float BackendName]
+        {
+            get { return this[BackendName.ToString(System.Globalization.CultureInfo.InvariantCulture)]; }
+        }
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRia
+{
+    public partial class LineSegment
+    {
+        public int Index { get; set; }
+    }
+}
