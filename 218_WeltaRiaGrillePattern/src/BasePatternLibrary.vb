@@ -300,8 +300,8 @@ Public MustInherit Class BasePatternLibrary
         CenterToCenter
         Center
         Inside
-        Distance
-        Size
+        Distance = Equal_Daylights
+        Size = Equal_CenterLines
         FractionalLites
         SDL
         Based_from_Centerline_of_Joinery

@@ -8,6 +8,11 @@ namespace WeltaRia
         public void SetCurrentAnswerAndAnsweredBy(Answer answer, AnsweredBy answeredBy)
         {
             CurrentAnswer = answer;
+            // The patterns read a picked answer also as the question's text and, when it names a number, its value.
+            CurrentStringValue = answer == null ? "" : answer.BackendName;
+            float value;
+            if (float.TryParse(CurrentStringValue, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out value))
+                CurrentFloatValue = value;
             AnsweredBy = answeredBy;
         }
 

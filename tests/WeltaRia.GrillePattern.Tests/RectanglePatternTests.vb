@@ -1,0 +1,246 @@
+Option Strict Off
+
+Imports System.Drawing
+Imports System.IO
+Imports WeltaRia
+Imports WeltaRia.Grille
+Imports Xunit
+
+Public Class RectanglePatternTests
+
+    Private Shared ReadOnly BuildOutput As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin"))
+
+    ''' <summary>The PK library the pattern runs in: no functions, over a data access with no data.</summary>
+    Private Class TestLibrary
+        Inherits AVSALibrary
+
+        Public Overrides Function RunFunction(ByVal FunctionName As String, ByVal ParamArray Parameters() As Object) As Object
+            Return Nothing
+        End Function
+
+        Public Overrides Function RunPKLibraryClassFunction(ByVal LibraryID As Integer, ByVal ClassName As String, ByVal FunctionName As String, ByVal ParamArray Parameters() As Object) As Object
+            Return Nothing
+        End Function
+    End Class
+
+    Private Class TestDataAccess
+        Implements WeltaRia.Data.IDataAccess
+
+        Public Function GetMullWindowGroupClass(ByVal ID As Integer) As Object Implements WeltaRia.Data.IDataAccess.GetMullWindowGroupClass
+            Return Nothing
+        End Function
+
+        Public Property DebugMode As Boolean Implements WeltaRia.Data.IDataAccess.DebugMode
+        Public Property CreatingPKCache As Boolean Implements WeltaRia.Data.IDataAccess.CreatingPKCache
+
+        Public ReadOnly Property CurrentBrandID As Integer Implements WeltaRia.Data.IDataAccess.CurrentBrandID
+            Get
+                Return 0
+            End Get
+        End Property
+
+        Public ReadOnly Property ProductGroups As Hashtable Implements WeltaRia.Data.IDataAccess.ProductGroups
+            Get
+                Return New Hashtable
+            End Get
+        End Property
+
+        Public ReadOnly Property ConnectionString As String Implements WeltaRia.Data.IDataAccess.ConnectionString
+            Get
+                Return ""
+            End Get
+        End Property
+
+        Public Function GetStainedGlassList() As ArrayList Implements WeltaRia.Data.IDataAccess.GetStainedGlassList
+            Return New ArrayList
+        End Function
+
+        Public ReadOnly Property PKVersion As Integer Implements WeltaRia.Data.IDataAccess.PKVersion
+        Public ReadOnly Property PKPath As String = "" Implements WeltaRia.Data.IDataAccess.PKPath
+        Public ReadOnly Property ConfiguratorPath As String = "" Implements WeltaRia.Data.IDataAccess.ConfiguratorPath
+        Public ReadOnly Property DataAccessSQLConnectionType As WeltaRia.Data.SQLConnectionType Implements WeltaRia.Data.IDataAccess.DataAccessSQLConnectionType
+
+        Public Function LookupPricingAttr(ByVal PriceCode As String, ByVal PriceGroup As String, ByVal Attr1 As String, ByVal Attr2 As String) As Single Implements WeltaRia.Data.IDataAccess.LookupPricingAttr
+            Return 0
+        End Function
+
+        Public Function LookupPricingAttr(ByVal PriceCode As String, ByVal PriceGroup As String, ByVal Attr1 As String, ByVal Attr2 As String, ByVal priceBook As Integer) As Single Implements WeltaRia.Data.IDataAccess.LookupPricingAttr
+            Return 0
+        End Function
+
+        Public Function LookupPricingDim(ByVal PriceCode As String, ByVal PriceGroup As String, ByVal Width As Single, ByVal Height As Single, ByRef ReturnCode As WeltaRia.Data.PricingReturnCodes, ByVal priceBook As Integer) As Single Implements WeltaRia.Data.IDataAccess.LookupPricingDim
+            Return 0
+        End Function
+
+        Public Function LookupDimAttr(ByVal Code As String, ByVal Group As String, ByVal Width As Single, ByVal Height As Single, ByRef ReturnCode As WeltaRia.Data.PricingReturnCodes) As String Implements WeltaRia.Data.IDataAccess.LookupDimAttr
+            Return ""
+        End Function
+
+        Public Function LookupAttribute(ByVal Attr1 As String, ByVal Attr2 As String, ByVal Attr3 As String, ByVal Group As String) As String Implements WeltaRia.Data.IDataAccess.LookupAttribute
+            Return ""
+        End Function
+
+        Public Function GetLeadTimeCodeValue(ByVal LeadTimeCode As String) As Integer Implements WeltaRia.Data.IDataAccess.GetLeadTimeCodeValue
+            Return 0
+        End Function
+
+        Public Function LookupAttributesByAttr1And2(ByVal Attr1 As String, ByVal Attr2 As String, ByVal GroupID As Integer) As System.Collections.Generic.IDictionary(Of String, String) Implements WeltaRia.Data.IDataAccess.LookupAttributesByAttr1And2
+            Return New System.Collections.Generic.Dictionary(Of String, String)()
+        End Function
+
+        Public Function TranslateMessage(ByVal keyColumnValue As String, ByVal translationTable As WeltaRia.TranslationTables) As String Implements WeltaRia.Data.IDataAccess.TranslateMessage
+            Return keyColumnValue
+        End Function
+
+        Public Function TranslateMessage(ByVal defaultValue As String, ByVal keyColumnValue As String, ByVal translationTable As WeltaRia.TranslationTables, ByVal toTranslateColumnName As String) As String Implements WeltaRia.Data.IDataAccess.TranslateMessage
+            Return defaultValue
+        End Function
+
+        Public Function GetStandardPKMessageTranslation(ByVal messageId As Integer, ByVal defaultValue As String) As String Implements WeltaRia.Data.IDataAccess.GetStandardPKMessageTranslation
+            Return defaultValue
+        End Function
+
+        Public ReadOnly Property WorkingPath As String Implements WeltaRia.Data.IDataAccess.WorkingPath
+            Get
+                Return ""
+            End Get
+        End Property
+
+        Public Function GetDrawingOffsets(ByVal SeriesID As Integer, ByVal PType As WeltaRia.ProductTypes, ByVal Shape As WeltaRia.WindowTypes, ByVal BasePType As WeltaRia.ProductTypes, ByVal PConf As WeltaRia.ProductConfigurations) As WeltaRia.DrawingOffsetList Implements WeltaRia.Data.IDataAccess.GetDrawingOffsets
+            Return New WeltaRia.DrawingOffsetList()
+        End Function
+
+        Public Function GetSGDimension(ByRef type As String) As Double Implements WeltaRia.Data.IDataAccess.GetSGDimension
+            Return 0
+        End Function
+
+        Public Function GetGrilleAppClass(ByVal GAI As Integer, ByVal monikeranddll As String) As Object Implements WeltaRia.Data.IDataAccess.GetGrilleAppClass
+            Return Nothing
+        End Function
+
+        Public Function GetGrillePatternClass(ByVal GPI As Integer, ByVal monikeranddll As String) As Object Implements WeltaRia.Data.IDataAccess.GetGrillePatternClass
+            Return Nothing
+        End Function
+    End Class
+
+    Private Shared Function NewFactory() As TelvoTia
+        Dim factory As New TelvoTia
+        factory.Initialize(False, Nothing, BuildOutput, "Company", BuildOutput, Nothing, CompiledPKDLLTypes.VBNET, Nothing, Nothing,
+                           -1, False, False, String.Empty, False, False, PKCacheLogLevels.None, False)
+        Return factory
+    End Function
+
+    Private Shared Function NewQuestion(name As String, type As QuestionTypes, ParamArray answers() As String) As Question
+        Dim question As New Question With {.BackendName = name, .DisplayName = name, .QuestionType = type}
+        For Each answer In answers
+            question.Answers.Add(New Answer With {.BackendName = answer, .DisplayName = answer})
+        Next
+        If answers.Length > 0 Then question.SetCurrentAnswerAndAnsweredBy(question.Answers(0))
+        Return question
+    End Function
+
+    ''' <summary>A one-pane window of the given daylight opening, with pattern n loaded through the class factory.</summary>
+    Friend Shared Function LoadPattern(id As String, width As Single, height As Single) As AGrillePattern
+        Dim window As New Window
+        window.glass = New GlassList
+        Dim pane As New Glass With {.DOWidth = width, .DOHeight = height, .Width = width, .Height = height, .GlassShape = WindowTypes.Rectangle}
+        pane.DOSegments.AddLineSegment(0, 0, width, 0)
+        pane.DOSegments.AddLineSegment(width, 0, width, height)
+        pane.DOSegments.AddLineSegment(width, height, 0, height)
+        pane.DOSegments.AddLineSegment(0, height, 0, 0)
+        window.glass.Add(pane)
+        Dim engine As New clsGrilleEngine
+        engine.Steps.Add(New [Step](window, pane))
+        window.GrilleEngine = engine
+        Dim app As New clsGrilleApp With {.BarThickness = 0.75F, .DisplayName = "Flat"}
+        app.Questions.Add(NewQuestion("Bar Size", QuestionTypes.PickList, "3/4"""))
+        Dim pattern = CType(NewFactory().GetObject("grillepattern", id, "", 0), AGrillePattern)
+        pattern.window = window
+        pattern.DisplayName = "Two By Two"
+        pattern.LibraryObject = New TestLibrary With {.DataAccess = New TestDataAccess}
+        pattern.DataAccess = pattern.LibraryObject.DataAccess
+        window.DataAccess = pattern.DataAccess
+        pattern.Grilleapp = app
+        window.Grilleapp = app
+        window.Grillepattern = pattern
+        pattern.glass = window.glass
+        pattern.Questions.Add(NewQuestion("Grille Division Type", QuestionTypes.PickList, "Custom", "Typical", "Custom Specify", "None"))
+        pattern.Questions.Add(NewQuestion("Number Wide", QuestionTypes.PickList, "0", "1", "2", "3"))
+        pattern.Questions.Add(NewQuestion("Number High", QuestionTypes.PickList, "0", "1", "2", "3"))
+        For Each name In {"Bring Vertical Bars Through", "Bring Horizontal Bars Through"}
+            pattern.Questions.Add(NewQuestion(name, QuestionTypes.YesNo, "No", "Yes", "Custom Aligned"))
+        Next
+        pattern.Questions.Add(NewQuestion("Equal Spacing", QuestionTypes.YesNo, "True", "False"))
+        For Each name In {"Vertical Bar Type", "Horizontal Bar Type"}
+            pattern.Questions.Add(NewQuestion(name, QuestionTypes.PickList, "Rectangle"))
+        Next
+        For Each name In {"Grille Bar Spacing", "Checkrail Bar Number", "Number of Lites", "Number of Rectangle Lites", "Number of Radius Lites", "Standard Number Wide", "Standard Number High", "Standard Number of Lites"}
+            pattern.Questions.Add(NewQuestion(name, QuestionTypes.Numeric))
+        Next
+        pattern.Questions.Add(NewQuestion("Standard", QuestionTypes.YesNo, "No", "Yes"))
+        pattern.Questions.Add(NewQuestion("Custom Specify Type", QuestionTypes.PickList, "Daylight Opening"))
+        pattern.Questions.Add(NewQuestion("Custom Specify Direction", QuestionTypes.PickList, "Left to Right, Bottom to Top"))
+        For i = 1 To 5
+            pattern.Questions.Add(NewQuestion("Vertical Specify " & i, QuestionTypes.Numeric))
+            pattern.Questions.Add(NewQuestion("Horizontal Specify " & i, QuestionTypes.Numeric))
+        Next
+        pattern.Initialize()
+        ' The wizard answers each pane's counts with the answers the pattern picked for them.
+        For Each name In {"Number Wide", "Number High"}
+            pane.Questions(name).SetCurrentAnswerAndAnsweredBy(pane.Questions(name).CurrentAnswer)
+        Next
+        Return pattern
+    End Function
+
+    <Fact>
+    Public Sub LaysOutOneBarEachWayThroughTheMiddleOfEachGlassSize()
+        For Each size In {New SizeF(20, 30), New SizeF(36, 48)}
+            Dim pattern = LoadPattern("1325", size.Width, size.Height)
+            pattern.ApplyLayout()
+
+            Assert.Equal("WeltaRia.GrillePattern.GP1325", pattern.GetType().FullName)
+            Assert.Equal(2, pattern.GrilleBars.Count)
+            Dim horizontal = pattern.GrilleBars.Single(Function(b) Math.Abs(b.DrawStartY - b.DrawEndY) < 0.001)
+            Dim vertical = pattern.GrilleBars.Single(Function(b) Math.Abs(b.DrawStartX - b.DrawEndX) < 0.001)
+            Assert.Equal(size.Height / 2, horizontal.DrawStartY, 3)
+            Assert.Equal({0.0F, size.Width}, {horizontal.DrawStartX, horizontal.DrawEndX})
+            Assert.Equal(size.Width / 2, vertical.DrawStartX, 3)
+            ' Each bar is cut to the opening as an outline and a mesh of triangles over its corners.
+            For Each bar In pattern.GrilleBars
+                Assert.NotEmpty(bar.GrilleBarSegments)
+                Assert.Equal((bar.Positions.Count - 2) * 3, bar.TriangleIndices.Count)
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub OffsetsALightSpeedGrilleByItsBarSize()
+        Dim pattern As Object = LoadPattern("1325", 20, 30)
+        Dim window As AWindow = pattern.window
+        Dim app As AGrilleApp = pattern.Grilleapp
+        app.GAI = 20
+        Dim joinery As Object = pattern.GetJoineryTypeClassForPattern()
+        pattern.SetJoineryTypeForPattern(window, window.glass(0), joinery)
+        Assert.Equal(-7 / 16.0F, CSng(joinery.LightSpeedHeightOffset))
+        Assert.Equal(-7 / 16.0F, CSng(joinery.LightSpeedWidthOffset))
+        Assert.Equal("GrilleAppLightSpeed", joinery.DivisionType.ToString())
+
+        app.Questions("Bar Size").SetCurrentAnswerAndAnsweredBy(New Answer With {.BackendName = "7/8"""})
+        pattern.SetJoineryTypeForPattern(window, window.glass(0), joinery)
+        Assert.Equal(-5 / 16.0F, CSng(joinery.LightSpeedHeightOffset))
+
+        ' Another grille application keeps the standard division.
+        app.GAI = 1
+        pattern.SetJoineryTypeForPattern(window, window.glass(0), joinery)
+        Assert.Equal("None", joinery.DivisionType.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub LaysNoBarsOverAGlassOfNegativeSize()
+        Dim pattern = LoadPattern("1325", 20, 30)
+        pattern.glass(0).DOWidth = -1
+        pattern.ApplyLayout()
+        Assert.Empty(pattern.GrilleBars)
+    End Sub
+
+End Class
