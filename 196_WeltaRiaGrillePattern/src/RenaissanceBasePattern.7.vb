@@ -5,7 +5,7 @@ Partial Public MustInherit Class RenaissanceBasePattern
 	<Obsolete("WeltaRia.GrillePattern.LostLowerQtrRenaissanceTypes.ValidateSpecifyOptions is obsolete. Please use Public Overrides Sub ValidateSpecifyOptions(ByVal oGlass As WeltaRia.Glass, ByVal oChangedQ As WeltaRia.Question, ByVal oPrevChangedQ As WeltaRia.Question) instead", False)> _
 	Public Overrides Sub ValidateSpecifyOptions(ByVal oGlass As Glass)
 		' Passes no changed questions, so none of the change-specific branches run.
-		RenaissanceBasePattern.ValidateSpecifyOptions(oGlass, Nothing, Nothing)
+		ValidateSpecifyOptions(oGlass, Nothing, Nothing)
 	End Sub
 #End Region
 

@@ -325,6 +325,7 @@ Public MustInherit Class BasePatternLibrary
         Fixed
         Variable
         Elliptical
+        CustomNoDivision
     End Enum
     ''' <summary>
     ''' Class to store all the joinery settings of a pattern.

@@ -41,6 +41,9 @@ Public Class DrawSurroundRoutines
         RightHead
         LHRail
         RHRail
+        Angled45
+        Angled90
+        Angled135
     End Enum
 
 #End Region

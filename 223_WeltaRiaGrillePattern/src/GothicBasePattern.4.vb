@@ -445,18 +445,18 @@ that_step_is_not_ok:
                         ' fallback records that the bar could not be drawn in both directions.
                         Try
                             tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                                                    LRStartY, CType(xstartgb, Single), ConditionalGothicBarLoc, applylayoutProperties.BarThickness, Glass.Direction.none, Glass.Gothic.Divided, oGlass, _
+                                                                                    LRStartY, CType(xstartgb, Single), ConditionalGothicBarLoc, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.none, WeltaRia.Glass.Gothic.Divided, oGlass, _
                                                                                     applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
                         Catch ex As Exception
                             Try
                                 tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                                                    LRStartY, CType(xstartgb, Single), ConditionalGothicBarLoc, applylayoutProperties.BarThickness, Glass.Direction.vertical, Glass.Gothic.Divided, oGlass, _
+                                                                                    LRStartY, CType(xstartgb, Single), ConditionalGothicBarLoc, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.vertical, WeltaRia.Glass.Gothic.Divided, oGlass, _
                                                                                     applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
                                 GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                             Catch ex2 As Exception
                                 Try
                                     tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                                                   LRStartY, CType(xstartgb, Single), ConditionalGothicBarLoc, applylayoutProperties.BarThickness, Glass.Direction.horizontal, Glass.Gothic.Divided, oGlass, _
+                                                                                   LRStartY, CType(xstartgb, Single), ConditionalGothicBarLoc, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.horizontal, WeltaRia.Glass.Gothic.Divided, oGlass, _
                                                                                    applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
                                     GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                                 Catch ex3 As Exception
@@ -497,11 +497,11 @@ that_step_is_not_ok:
                 ' For these shapes the "Lower Rectangle Pattern" question must exist, because
                 ' its value is read without a check. "Yes" gives an undivided gothic.
                 If oGlass.Questions("Lower Rectangle Pattern").CurrentStringValue = "Yes" Then
-                    gothbar = Glass.Gothic.Undivided
+                    gothbar = WeltaRia.Glass.Gothic.Undivided
                 Else
-                    gothbar = Glass.Gothic.Divided
+                    gothbar = WeltaRia.Glass.Gothic.Divided
                 End If
-                If oGlass.GlassShape = WindowTypes.Irregular2 Then gothbar = Glass.Gothic.undividedbottom
+                If oGlass.GlassShape = WindowTypes.Irregular2 Then gothbar = WeltaRia.Glass.Gothic.undividedbottom
                 If Not (IsNothing(applylayoutProperties.sprlinebar)) Then
                     ' Picks the horizontal segment (Y change under 0.002) of the springline
                     ' bar with the highest StartY. The gothic bars are then built against that
@@ -569,31 +569,31 @@ that_step_is_not_ok:
                                 If GBCount = 0 And JoineryInfo.CornerGothicValid = True Then
                                     'left bull nose
                                     tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                            LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, Glass.Direction.horizontal, _
+                                                            LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.horizontal, _
                                                             gothbar, tempLinesave, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
                                 ElseIf GBCount = UBound(applylayoutProperties.BarXLoc) And JoineryInfo.CornerGothicValid = True Then
 
                                     tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, Glass.Direction.vertical, _
+                                                LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.vertical, _
                                                  gothbar, tempLinesave, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
                                 End If
 
                             Else
                                 Try
                                     tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                                        LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, Glass.Direction.none, _
+                                                                        LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.none, _
                                                                         gothbar, tempLinesave, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
                                 Catch ex As Exception
                                     Try
                                         tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                                        LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, Glass.Direction.vertical, _
+                                                                        LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.vertical, _
                                                                         gothbar, tempLinesave, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
                                         GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
 
                                     Catch ex2 As Exception
                                         Try
                                             tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                                        LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, Glass.Direction.horizontal, _
+                                                                        LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.horizontal, _
                                                                         gothbar, tempLinesave, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
                                             GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
 
@@ -615,29 +615,29 @@ that_step_is_not_ok:
                                     If GBCount = 0 And JoineryInfo.CornerGothicValid = True Then
                                         'left bull nose
                                         tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                                LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, Glass.Direction.horizontal, _
+                                                                LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.horizontal, _
                                                                 gothbar, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
                                     ElseIf GBCount = UBound(applylayoutProperties.BarXLoc) And JoineryInfo.CornerGothicValid = True Then
 
                                         tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                    LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, Glass.Direction.vertical, _
+                                                    LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.vertical, _
                                                      gothbar, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
 
                                     Else
                                         Try
                                             tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                            LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, Glass.Direction.none, _
+                                                            LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.none, _
                                                             gothbar, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
                                         Catch ex As Exception
                                             Try
                                                 tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                            LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, Glass.Direction.vertical, _
+                                                            LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.vertical, _
                                                             gothbar, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
                                                 GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                                             Catch ex2 As Exception
                                                 Try
                                                     tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                            LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, Glass.Direction.horizontal, _
+                                                            LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.horizontal, _
                                                             gothbar, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
                                                     GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                                                 Catch ex3 As Exception
@@ -651,18 +651,18 @@ that_step_is_not_ok:
                                 Case Else
                                     Try
                                         tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                            LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, Glass.Direction.none, _
+                                                            LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.none, _
                                                             gothbar, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
                                     Catch ex As Exception
                                         Try
                                             tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                            LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, Glass.Direction.vertical, _
+                                                            LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.vertical, _
                                                             gothbar, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
                                             GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                                         Catch ex2 As Exception
                                             Try
                                                 tempgbl = GetGrilleBarRoutines.GetGothicGrilleBar(CType((window.StartX + applylayoutProperties.BarXLoc(GBCount)), Single), _
-                                                            LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, Glass.Direction.horizontal, _
+                                                            LRStartY, CType((window.StartX + applylayoutProperties.BarXLoc(GBCount) + ExtraW), Single), LRStartY, applylayoutProperties.BarThickness, WeltaRia.Glass.Direction.horizontal, _
                                                             gothbar, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, JoineryInfo)
                                                 GrillePatternHelperFunctions.AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                                             Catch ex3 As Exception

@@ -66,7 +66,7 @@ Partial Public MustInherit Class GothicBasePattern
             .TempHeight = .DivHeight
 
             ' CustomNoDivision draws division bars with zero thickness.
-            If JoineryI.DivisionType = DivisionTypeEnum.CustomNoDivision Then
+            If JoineryI.DivisionType = DivisionType.CustomNoDivision Then
                 .DivBarThickness = 0
             Else
                 .DivBarThickness = .BarThickness

@@ -7,7 +7,7 @@ using System;
 
 namespace WeltaRia
 {
-    public class Answer : TormeVex.ProductGroups.ProductGroupInterface, IInfoLinkEntity
+    public partial class Answer : TormeVex.ProductGroups.ProductGroupInterface, IInfoLinkEntity
     {
         public string BackendName { get; set; }
         public string DisplayName { get; set; }

@@ -13,5 +13,11 @@ namespace WeltaRia
         {
             get { return this[BackendName.ToString(System.Globalization.CultureInfo.InvariantCulture)]; }
         }
+
+        /// <summary>The answer of that backend name; null when there is none.</summary>
+        public Answer ItemByName(string BackendName)
+        {
+            return this[BackendName];
+        }
     }
 }

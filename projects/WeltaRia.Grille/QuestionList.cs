@@ -3,7 +3,7 @@ using System.Collections.Generic;
 
 namespace WeltaRia
 {
-    public class QuestionList : List<Question>, ICloneable
+    public partial class QuestionList : List<Question>, ICloneable
     {
         /// <summary>The question with this back-end name, or null.</summary>
         public Question this[string BackendName]

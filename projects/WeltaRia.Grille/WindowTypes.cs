@@ -1352,6 +1352,8 @@ namespace WeltaRia
         wtArch,
         wtCircle,
         wtTriangle,
-        wtUndefined
+        wtUndefined,
+        GothicSemicircle,
+        GothicOutsideCircle
     }
 }
