@@ -41,9 +41,6 @@ Public Class DrawSurroundRoutines
         RightHead
         LHRail
         RHRail
-        Angled45
-        Angled90
-        Angled135
     End Enum
 
 #End Region
