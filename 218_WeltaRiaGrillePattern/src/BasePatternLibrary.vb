@@ -172,6 +172,7 @@ Public MustInherit Class BasePatternLibrary
         DOs
         Wide
         RabbetInside
+        DivisionOpening
     End Enum
 
     Public Enum RoundEnum
@@ -299,8 +300,8 @@ Public MustInherit Class BasePatternLibrary
         CenterToCenter
         Center
         Inside
-        Distance
-        Size
+        Distance = Equal_Daylights
+        Size = Equal_CenterLines
         FractionalLites
         SDL
         Based_from_Centerline_of_Joinery
@@ -324,6 +325,7 @@ Public MustInherit Class BasePatternLibrary
         Fixed
         Variable
         Elliptical
+        CustomNoDivision
     End Enum
     ''' <summary>
     ''' Class to store all the joinery settings of a pattern.
