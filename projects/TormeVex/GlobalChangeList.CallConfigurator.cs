@@ -1,0 +1,11 @@
+namespace TormeVex
+{
+    /// <summary>The answers a global change applies to the lines of a quote.</summary>
+    public class GlobalChangeList
+    {
+        public string GetSerialization()
+        {
+            return ModelData.ToXml(this);
+        }
+    }
+}

@@ -1,0 +1,11 @@
+namespace TormeVex
+{
+    /// <summary>What a global change did to each line.</summary>
+    public class GlobalChangesResultInfoList
+    {
+        public void LoadSerialization(string serialization)
+        {
+            ModelData.FromXml(this, serialization);
+        }
+    }
+}

@@ -1,0 +1,13 @@
+namespace TormeVex
+{
+    /// <summary>The images laid over product tree nodes, loaded once for the application and handed to each configurator.</summary>
+    public class ProdNodeImageOverlayRepository
+    {
+        public static ProdNodeImageOverlayRepository Instance { get; } = new ProdNodeImageOverlayRepository();
+
+        public string GetSerialization()
+        {
+            return ModelData.ToXml(this);
+        }
+    }
+}

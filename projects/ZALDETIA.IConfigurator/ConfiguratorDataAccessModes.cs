@@ -1,0 +1,10 @@
+namespace WeltaRia
+{
+    /// <summary>Where the configurator reads its data from.</summary>
+    public enum ConfiguratorDataAccessModes
+    {
+        Local,
+        Remote,
+        NoAppDomainReallyPoorHackForSSOP,
+    }
+}

@@ -1,0 +1,11 @@
+namespace WeltaRia
+{
+    /// <summary>The EDI data a new line item master is made from.</summary>
+    public class EDIConfiguratorData
+    {
+        public string GetSerialization()
+        {
+            return ConfiguratorParameterSerialization.ToXml(this);
+        }
+    }
+}

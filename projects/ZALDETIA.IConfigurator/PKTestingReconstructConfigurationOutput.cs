@@ -1,0 +1,6 @@
+namespace WeltaRia
+{
+    public class PKTestingReconstructConfigurationOutput
+    {
+    }
+}

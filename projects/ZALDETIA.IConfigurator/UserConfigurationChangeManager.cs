@@ -1,0 +1,16 @@
+namespace WeltaRia
+{
+    /// <summary>The configuration changes a user made in the configurator, kept for the next session.</summary>
+    public class UserConfigurationChangeManager
+    {
+        public string GetSerialization()
+        {
+            return ConfiguratorParameterSerialization.ToXml(this);
+        }
+
+        public void LoadSerialization(string serialization)
+        {
+            ConfiguratorParameterSerialization.FromXml(this, serialization);
+        }
+    }
+}
