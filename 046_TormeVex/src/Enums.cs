@@ -449,7 +449,16 @@ namespace TormeVex
     public enum ConfiguratorClasses
     {
         Primary = 0,
-        Secondary = 1
+        Secondary = 1,
+        Auto,
+        GlobalConfigurator,
+        PrototypePK,
+        Standard,
+        Undefined,
+        UnitConfigurator,
+        Unspecified,
+        WindowAndDoor,
+        WindowOrDoor,
     }
     
     public enum ConfiguratorPreferenceType
@@ -493,6 +502,33 @@ namespace TormeVex
         Unit,
         WebToPrint,
         Unitary,
+        AlternatesXrefProduct,
+        ApolloStair,
+        Braberen,
+        BraberenWindow,
+        Brivatia,
+        ClientsPartKatalog,
+        Custom,
+        DecorationLegacy,
+        DoorOrWindow,
+        Exception,
+        GlobalChanges,
+        OldParadigmMultipleValueAddConfigurator,
+        OldParadigmPKConfigurator,
+        OldParadigmPreFinishConfigurator,
+        QFab,
+        Resource,
+        SIGN,
+        Slidelite,
+        Unknown,
+        WindowSet,
+        ZalranoAres,
+        ZalranoEntryDoor,
+        ZalranoKitchenDoor,
+        ZalranoPatioDoor,
+        ZalranoShowroom,
+        ZalranoWindowAndDoor,
+        ZalranoWindowDealerQuote,
     }
 
     public enum ContactShippingRequiredField

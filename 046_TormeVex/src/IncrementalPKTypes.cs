@@ -7,6 +7,8 @@ namespace TormeVex
     {
         None = 0,
         Full = 1,
-        Incremental = 2
+        Incremental = 2,
+        AWS,
+        AWX,
     }
 }

@@ -3,6 +3,12 @@ namespace WeltaRia
     /// <summary>Whether, and how, a configurator session runs as an assessment.</summary>
     public enum AssessmentModes
     {
-        None
+        None,
+        False,
+        NotApplicable,
+        Off,
+        On,
+        Purchase,
+        Regular,
     }
 }

@@ -6,6 +6,7 @@ namespace TormeVex
         Undefined = 0,
         Imperial = 1,
         Metric = 2,
-        ImperialVeronaType = 3
+        ImperialVeronaType = 3,
+        United_States_Inches,
     }
 }

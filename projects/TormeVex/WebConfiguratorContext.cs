@@ -11,6 +11,7 @@ namespace TormeVex
         eNone,
         Inspire,
         Vendo,
-        WebDealerEntry
+        WebDealerEntry,
+        None,
     }
 }

@@ -5,5 +5,6 @@ namespace WeltaRia
     {
         EighthInch,
         SixtyFourth,
+        n16th,
     }
 }

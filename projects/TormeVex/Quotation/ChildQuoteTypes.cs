@@ -11,6 +11,8 @@ namespace TormeVex.Quotation
         PC,
         CreditMemo,
         OPTION_QUOTE,
-        FieldService
+        FieldService,
+        Service,
+        ServiceOrder,
     }
 }
