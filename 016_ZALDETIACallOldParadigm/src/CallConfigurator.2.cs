@@ -134,8 +134,7 @@ namespace ZALDETIA.CallOldParadigm
                                         IsDealerQuoteLine,
                                         false,
                                         null,
-                                        oLIM,
-                                        allowAddPartsInXml: true
+                                        oLIM
                                      );
                     noDomainConfigurator.ParentConfiguratorType = Params.ParentConfiguratorType;
 
@@ -413,8 +412,7 @@ namespace ZALDETIA.CallOldParadigm
                                         tempLIM.IsDealerQuoteLine,
                                         configuratorAppDomain != null,
                                         null,
-                                        null,
-                                        allowAddPartsInXml: true
+                                        null
                     );
 
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;
@@ -450,8 +448,7 @@ namespace ZALDETIA.CallOldParadigm
                                         tempLIM.IsDealerQuoteLine,
                                         false,
                                         null,
-                                        null,
-                                        allowAddPartsInXml: true
+                                        null
                     );
 
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;

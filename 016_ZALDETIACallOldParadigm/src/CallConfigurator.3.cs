@@ -42,7 +42,7 @@ namespace ZALDETIA.CallOldParadigm
             // A configurator without incremental PK can only run in a separate app domain. This
             // method returns IConfiguratorNoDomain, so such versions are rejected with an
             // exception instead of being loaded.
-            if (theCS.IncrementalPKType == IncrementalPKTypes.None)
+            if ((IncrementalPKTypes)theCS.IncrementalPKType == IncrementalPKTypes.None)
             {
                 throw new ApplicationException(string.Format(
                     "Cannot CreateCustomUseConfiguratorNoDomain for PK version {0} since that version predates " +

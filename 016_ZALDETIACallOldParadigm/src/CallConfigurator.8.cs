@@ -522,7 +522,7 @@ namespace ZALDETIA.CallOldParadigm
 			{
 			if (cfgWithoutDomain != null)
 			{
-				SetupConfigurator(cfgWithoutDomain, ConfigStruct, gClientID, false, false, false, true, oIM.UnitConfigLastModified, oIM.BrandID, oIM.IsDealerQuoteLine, CurrentAppDomain != null, oIM:oIM);
+				SetupConfigurator(cfgWithoutDomain, ConfigStruct, gClientID, false, false, false, true, oIM.UnitConfigLastModified, oIM.BrandID, oIM.IsDealerQuoteLine, CurrentAppDomain != null, lineItemMaster: oIM);
 				var sLIM = oIM.GetSerialization();
 				Return = cfgWithoutDomain.LoadNewLineItemMasterFromUnitConfig(ref sLIM);
 				oIM = new clsLineItemMaster();
@@ -531,7 +531,7 @@ namespace ZALDETIA.CallOldParadigm
 			}
 			else
 			{
-				SetupConfigurator(cfg, ConfigStruct, gClientID, false, false, false, true, oIM.UnitConfigLastModified, oIM.BrandID, oIM.IsDealerQuoteLine, false, oIM:oIM);
+				SetupConfigurator(cfg, ConfigStruct, gClientID, false, false, false, true, oIM.UnitConfigLastModified, oIM.BrandID, oIM.IsDealerQuoteLine, false, lineItemMaster: oIM);
 				Return = cfg.LoadNewLineItemMasterFromUnitConfig(ref oIM);
 			}
 			UpdateStateAfterConfigurator(cfg, cfgWithoutDomain, false);
@@ -760,12 +760,12 @@ namespace ZALDETIA.CallOldParadigm
 			}
 		}
 
-		private void SetLineItemMasterParams(ConfiguratorLineItemMasterParams Params, clsLineItemMaster LineItemMaster, bool UpdatePreferences, PreferenceGroupList Preferences)
+		private void SetLineItemMasterParams(ConfiguratorLineItemMasterParams Params, clsLineItemMaster LineItemMaster, bool UpdatePreferences, PreferenceGroupList Preferences = null)
 		{
 			SetLineItemMasterParams(Params, null, LineItemMaster, UpdatePreferences, Preferences);
 		}
 
-		private void SetLineItemMasterParams(ConfiguratorLineItemMasterParams Params, LineItemMasterList LineItemMasterList, clsLineItemMaster LineItemMaster, bool UpdatePreferences, PreferenceGroupList Preferences)
+		private void SetLineItemMasterParams(ConfiguratorLineItemMasterParams Params, LineItemMasterList LineItemMasterList, clsLineItemMaster LineItemMaster, bool UpdatePreferences, PreferenceGroupList Preferences = null)
 		{
 			SetLineItemMasterParams(Params, LineItemMasterList, LineItemMaster, string.Empty, string.Empty, UpdatePreferences, Preferences);
 		}
@@ -774,7 +774,7 @@ namespace ZALDETIA.CallOldParadigm
 		/// Reset clears any earlier values from a reused params object before the new ones are
 		/// assigned.
 		/// </summary>
-		private void SetLineItemMasterParams(ConfiguratorLineItemMasterParams Params, LineItemMasterList LineItemMasterList, clsLineItemMaster LineItemMaster, string QuickCode, string ErrorMessage, bool UpdatePreferences, PreferenceGroupList Preferences)
+		private void SetLineItemMasterParams(ConfiguratorLineItemMasterParams Params, LineItemMasterList LineItemMasterList, clsLineItemMaster LineItemMaster, string QuickCode, string ErrorMessage, bool UpdatePreferences, PreferenceGroupList Preferences = null)
 		{
 			if (Params == null)
 			{

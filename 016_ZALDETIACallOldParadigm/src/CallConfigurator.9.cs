@@ -87,7 +87,7 @@ namespace ZALDETIA.CallOldParadigm
 
                 // This is skipped when setup or the copy throws. In that case the exception
                 // propagates and nothing is returned.
-                UpdateStateAfterConfigurator(newConfiguratorNoDomain, newConfigurator, isDealerQuote: false);
+                UpdateStateAfterConfigurator(newConfiguratorNoDomain, newConfigurator, false);
             }
             finally
             {

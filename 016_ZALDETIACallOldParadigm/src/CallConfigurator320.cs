@@ -476,7 +476,7 @@ namespace ZALDETIA.CallOldParadigm
             return bReturn;
         }
 
-		private void SetupConfigurator(IConfigurator IConfig, ConfiguratorStruct versioninfo, Guid gClientID, bool SpecialOrder, bool KeepPrices, bool KeepCustomerPrices, bool PassPreferences, DateTime LastModified, int iBrandID, bool IsDealerQuoteLine, bool InAppDomain, int? PKVendorID, clsLineItemMaster lineItemMaster, bool runNomenclaturePKTest)
+		private void SetupConfigurator(IConfigurator IConfig, ConfiguratorStruct versioninfo, Guid gClientID, bool SpecialOrder, bool KeepPrices, bool KeepCustomerPrices, bool PassPreferences, DateTime LastModified, int iBrandID, bool IsDealerQuoteLine, bool InAppDomain, int? PKVendorID = null, clsLineItemMaster lineItemMaster = null, bool runNomenclaturePKTest = false)
 		{
             // Forwards with no image overlay repository, brand list, client info, PK vendor list
             // or vendor-client mapping, so those are loaded inside the full overload where needed.
@@ -484,7 +484,7 @@ namespace ZALDETIA.CallOldParadigm
         }
 
         private void SetupConfigurator(IConfigurator IConfig, ConfiguratorStruct versioninfo, Guid gClientID, bool SpecialOrder, bool KeepPrices, bool KeepCustomerPrices, bool PassPreferences, string PKOverridePath, DateTime LastModified, int iBrandID, 
-            bool IsDealerQuoteLine, bool InAppDomain, int? PKVendorID, clsLineItemMaster lineItemMaster, bool runNomenclaturePKTest, bool loadImageOverlayRepository)
+            bool IsDealerQuoteLine, bool InAppDomain, int? PKVendorID, clsLineItemMaster lineItemMaster, bool runNomenclaturePKTest = false, bool loadImageOverlayRepository = false)
         {
             // PKOverridePath is not passed on to the full overload.
             this.SetupConfigurator(IConfig, versioninfo, gClientID, SpecialOrder, KeepPrices, KeepCustomerPrices, PassPreferences, LastModified, iBrandID, IsDealerQuoteLine, InAppDomain, PKVendorID, lineItemMaster, runNomenclaturePKTest, loadImageOverlayRepository, null, null, null, null);
@@ -754,12 +754,12 @@ namespace ZALDETIA.CallOldParadigm
                                 CPBrand brand = lineItemMaster != null ? availableBrands.Find(cpb => cpb.BrandID == lineItemMaster.BrandID) : null;
                                 bool runConfiguratorAfterClientInfoSave = (m_oAppConfig != null ? m_oAppConfig.RunConfiguratorAfterShippingChanges : false);
 
-                                this.SetupConfiguratorClientInfo(ref clientInfoForConfigurator, gClientID, m_gClientShipID, runConfiguratorAfterClientInfoSave, this.m_oAppObj, this.oDA, this.m_oProgrammingPoints, this.oUser,
+                                SetupConfiguratorClientInfo(ref clientInfoForConfigurator, gClientID, m_gClientShipID, runConfiguratorAfterClientInfoSave, this.m_oAppObj, this.oDA, this.m_oProgrammingPoints, this.oUser,
                                                                  this.m_oQuote, appliedPromoInfo, dtDiscountEffDate, lineItemMaster, brand, IConfig, true);
 
                                 // clientinfoforconfiguratortype ClientInfo
                                 // Discounts
-                                this.UpdateClientInfoForConfiguratorFromQuoteCallParadigm(clientInfoForConfigurator, this.oShippingInfo, this.sContactName, this.sContactID, this.alAdditionalDiscounts);
+                                UpdateClientInfoForConfiguratorFromQuoteCallParadigm(clientInfoForConfigurator, this.oShippingInfo, this.sContactName, this.sContactID, this.alAdditionalDiscounts);
                                 ClientInfo oClientInfo = clientInfoForConfigurator.ClientInfo;
 
                                 IConfig.ClientInfo = oClientInfo.GetSerialization();
@@ -858,7 +858,7 @@ namespace ZALDETIA.CallOldParadigm
         /// <param name="PKVendorID"></param>
         /// <param name="lineItemMaster"></param>
         private void SetupConfigurator(IConfiguratorNoDomain IConfig, ConfiguratorStruct versioninfo, Guid gClientID, bool SpecialOrder, bool KeepPrices, bool KeepCustomerPrices, bool PassPreferences, DateTime LastModified, int iBrandID, bool IsDealerQuoteLine, 
-            bool forCaching, int? PKVendorID, clsLineItemMaster lineItemMaster, bool runNomenclaturePKTest)
+            bool forCaching, int? PKVendorID = null, clsLineItemMaster lineItemMaster = null, bool runNomenclaturePKTest = false)
         {
             // Forwards with loadImageOverlayRepository set to false.
             this.SetupConfigurator(IConfig, versioninfo, gClientID, SpecialOrder, KeepPrices, KeepCustomerPrices, PassPreferences, LastModified, iBrandID, IsDealerQuoteLine, forCaching, PKVendorID, lineItemMaster, runNomenclaturePKTest, false);

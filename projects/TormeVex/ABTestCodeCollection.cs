@@ -2,7 +2,7 @@ using System.Collections.Generic;
 using System;
 namespace TormeVex
 {
-    public class ABTestCodeCollection : List<ABTestCode>
+    public partial class ABTestCodeCollection : List<ABTestCode>
     {
         public bool HasTestCode(string code)
         {

@@ -3,7 +3,7 @@ using System.Xml;
 namespace TormeVex
 {
     /// <summary>The promotions applied to a quote, written as one AppliedPromotionList element.</summary>
-    public class AppliedPromotionList : System.Collections.Generic.List<AppliedPromotion>
+    public partial class AppliedPromotionList : System.Collections.Generic.List<AppliedPromotion>
     {
         public void GetSerialization(XmlWriter myXmlTextWriter)
         {

@@ -6,7 +6,7 @@ using TormeVex.Quotation;
 namespace TormeVex
 {
     /// <summary>What a new or edit request hands the configurator, and what it hands back.</summary>
-    public class ConfiguratorLineItemMasterParams
+    public partial class ConfiguratorLineItemMasterParams
     {
         public clsLineItemMaster LineItemMaster { get; set; }
         public LineItemMasterList LineItemMasterList { get; set; }

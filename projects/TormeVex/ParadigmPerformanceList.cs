@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace TormeVex
 {
     /// <summary>The performance counters a data access collects while it loads.</summary>
-    public class ParadigmPerformanceList : List<ParadigmPerformance>
+    public partial class ParadigmPerformanceList : List<ParadigmPerformance>
     {
         /// <summary>Adds a counter, not yet started, with this name and description.</summary>
         public ParadigmPerformance AddCounter(string Name, string Description)

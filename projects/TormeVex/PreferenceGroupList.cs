@@ -1,7 +1,7 @@
 namespace TormeVex
 {
     /// <summary>The preference groups a configurator session shows and updates.</summary>
-    public class PreferenceGroupList
+    public partial class PreferenceGroupList
     {
     }
 }

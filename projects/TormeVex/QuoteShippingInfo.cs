@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex
 {
-    public class QuoteShippingInfo : Quotation.AddressInfo
+    public partial class QuoteShippingInfo : Quotation.AddressInfo
     {
         /// <summary>Whether any address or contact field is filled.</summary>
         public bool HasShippingFields()

@@ -2,7 +2,7 @@ using System.Collections.Generic;
 
 namespace TormeVex
 {
-    public class WarrantyList : List<Warranty>
+    public partial class WarrantyList : List<Warranty>
     {
     }
 }

@@ -8,7 +8,7 @@ namespace WeltaRia.ProgrammingPoints
     /// parameter classes of this library. A customer assembly derives from it and overrides the hooks
     /// it needs; the host loads that class by name and raises the hooks on it.
     /// </summary>
-    public abstract class AProgrammingPoints
+    public abstract partial class AProgrammingPoints
     {
         /// <summary>
         /// Lets the customer show another text for a price. Returns true when it set

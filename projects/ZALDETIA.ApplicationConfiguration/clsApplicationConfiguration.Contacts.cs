@@ -77,6 +77,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "CustomInstallAt": CustomInstallAt = bValue; break;
                 case "CustomerSearchAssembly": CustomerSearchAssembly = sValue; break;
                 case "CustomerSearchClass": CustomerSearchClass = sValue; break;
+                default: ProcessCallConfiguratorSetting(Name, sValue, bValue); break;
             }
         }
     }

@@ -7,7 +7,7 @@ namespace ZALDETIA.ApplicationObject
     /// The running application's shared state, handed to each screen and plug-in: here the
     /// logged-in user, whose rights decide what they may see.
     /// </summary>
-    public class clsApplicationObject
+    public partial class clsApplicationObject
     {
         public clsUser User { get; set; }
 

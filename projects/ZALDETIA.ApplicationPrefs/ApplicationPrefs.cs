@@ -4,7 +4,7 @@ namespace ZALDETIA.ApplicationPrefs
     /// The user's application preferences. The namespace is declared by no part; only the members
     /// its callers use are here.
     /// </summary>
-    public class ApplicationPrefs
+    public partial class ApplicationPrefs
     {
         /// <summary>Folder the order integration writes its export file to; empty for the default.</summary>
         public string OrderIntegrationExportPath { get; set; }

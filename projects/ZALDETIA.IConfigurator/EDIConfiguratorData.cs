@@ -5,7 +5,7 @@ namespace WeltaRia
     {
         public string GetSerialization()
         {
-            return ConfiguratorParameterSerialization.ToXml(this);
+            return TormeVex.ConfiguratorParameterSerialization.ToXml(this);
         }
     }
 }

@@ -17,12 +17,12 @@ namespace WeltaRia
 
         public string GetSerialization()
         {
-            return ConfiguratorParameterSerialization.ToXml(this);
+            return TormeVex.ConfiguratorParameterSerialization.ToXml(this);
         }
 
         public void LoadSerialization(string serialization)
         {
-            ConfiguratorParameterSerialization.FromXml(this, serialization);
+            TormeVex.ConfiguratorParameterSerialization.FromXml(this, serialization);
         }
     }
 }

@@ -295,7 +295,7 @@ namespace WeltaRia
         clsUser UserObjNoDomain { get; set; }
         String UserXML { get; set; }
         bool ValidItemCode(string Code);
-        WarrantyList WarrantiesAvailable { get; set; }
+        TormeVex.WarrantyList WarrantiesAvailable { get; set; }
         TormeVex.WebConfiguratorContext WebContext { get; set; }
     }
 

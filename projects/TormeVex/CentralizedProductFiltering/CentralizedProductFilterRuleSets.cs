@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex.CentralizedProductFiltering
 {
-    public class CentralizedProductFilterRuleSets : Dictionary<int, CentralizedProductFilterRuleSet>
+    public partial class CentralizedProductFilterRuleSets : Dictionary<int, CentralizedProductFilterRuleSet>
     {
         /// <summary>The rules of every set by rule ID, rebuilt from the sets.</summary>
         public Dictionary<int, CentralizedProductFilterRule> RulesByID { get; } = new Dictionary<int, CentralizedProductFilterRule>();

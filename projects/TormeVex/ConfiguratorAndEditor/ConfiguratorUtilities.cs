@@ -6,7 +6,7 @@ using TormeVex.Security;
 namespace TormeVex.ConfiguratorAndEditor
 {
     /// <summary>Helpers the configurator and the editor share.</summary>
-    public static class ConfiguratorUtilities
+    public static partial class ConfiguratorUtilities
     {
         /// <summary>
         /// The configurator's settings for the current UI culture: the encrypted

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace TormeVex.NameValue
 {
     /// <summary>Names with their integer IDs.</summary>
-    public class NameIDList : System.Collections.Generic.List<NameID>
+    public partial class NameIDList : System.Collections.Generic.List<NameID>
     {
     }
 }

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace TormeVex.PKConformanceRules
 {
     /// <summary>The conformance rules to run, or the results they gave, in order.</summary>
-    public class PKConformanceRuleList : List<PKConformanceRule>
+    public partial class PKConformanceRuleList : List<PKConformanceRule>
     {
     }
 }

@@ -1,7 +1,7 @@
 namespace TormeVex.PerformanceData
 {
     /// <summary>The timings of one configurator session; each new or edit request starts a fresh one.</summary>
-    public class ConfigurationSessionPerformanceInfo
+    public partial class ConfigurationSessionPerformanceInfo
     {
     }
 }

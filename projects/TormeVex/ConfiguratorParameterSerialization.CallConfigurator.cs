@@ -3,7 +3,7 @@ using System.Globalization;
 using System.Reflection;
 using System.Xml.Linq;
 
-namespace WeltaRia
+namespace TormeVex
 {
     /// <summary>
     /// How the configurator's parameter objects cross an AppDomain as text: one element per public

@@ -1,0 +1,17 @@
+using System.Collections.Generic;
+using System.Xml.Linq;
+
+namespace TormeVex.CentralizedProductFiltering
+{
+    public partial class CentralizedProductFilterRuleSets
+    {
+        /// <summary>&lt;CentralizedProductFilterRuleSets&gt; with a &lt;Set Key=".."&gt; per set holding its rules.</summary>
+        public string GetSerialization()
+        {
+            XElement root = new XElement("CentralizedProductFilterRuleSets");
+            foreach (KeyValuePair<int, CentralizedProductFilterRuleSet> set in this)
+                root.Add(new XElement("Set", new XAttribute("Key", set.Key), XElement.Parse(ModelData.ToXml(set.Value))));
+            return root.ToString(SaveOptions.DisableFormatting);
+        }
+    }
+}

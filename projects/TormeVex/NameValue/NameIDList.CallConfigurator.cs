@@ -1,0 +1,10 @@
+namespace TormeVex.NameValue
+{
+    public partial class NameIDList
+    {
+        public void LoadSerialization(string serialization)
+        {
+            ModelData.FromXml(this, serialization);
+        }
+    }
+}
