@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace WeltaRia.Data
 {
     /// <summary>A group of preferences.</summary>
-    public class PreferenceGroup
+    public partial class PreferenceGroup
     {
 
         public string BackendName { get; set; }

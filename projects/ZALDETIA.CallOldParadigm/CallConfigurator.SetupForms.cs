@@ -31,13 +31,13 @@ namespace ZALDETIA.CallOldParadigm
         }
 
         private void SetupConfigurator(IConfiguratorNoDomain IConfig, ConfiguratorStruct versioninfo, Guid ClientID,
-            bool SpecialOrder, bool KeepPrices, bool KeepCustomerPrices, bool PassPreferences, ConfiguratorLineItemMasterParams LIMParams,
+            bool SpecialOrder, bool KeepPrices, bool KeepCustomerPrices, bool PassPreferences, clsLineItemMaster LIMParams,
             DateTime UnitConfigLastModified, int BrandID, bool isDealerQuote, bool allowMultiSelect, int? QuoteOptionModeID,
             bool isResidentialView)
         {
             IConfig.AllowMultiSelect = allowMultiSelect;
             SetupConfigurator(IConfig, versioninfo, ClientID, SpecialOrder, KeepPrices, KeepCustomerPrices, PassPreferences,
-                UnitConfigLastModified, BrandID, isDealerQuote, false, null, LIMParams.LineItemMaster, false);
+                UnitConfigLastModified, BrandID, isDealerQuote, false, null, LIMParams, false);
         }
     }
 }
