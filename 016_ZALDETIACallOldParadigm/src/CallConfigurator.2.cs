@@ -134,7 +134,8 @@ namespace ZALDETIA.CallOldParadigm
                                         IsDealerQuoteLine,
                                         false,
                                         null,
-                                        oLIM
+                                        oLIM,
+                                        allowAddPartsInXml: true
                                      );
                     noDomainConfigurator.ParentConfiguratorType = Params.ParentConfiguratorType;
 
@@ -412,7 +413,8 @@ namespace ZALDETIA.CallOldParadigm
                                         tempLIM.IsDealerQuoteLine,
                                         configuratorAppDomain != null,
                                         null,
-                                        null
+                                        null,
+                                        allowAddPartsInXml: true
                     );
 
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;
@@ -448,7 +450,8 @@ namespace ZALDETIA.CallOldParadigm
                                         tempLIM.IsDealerQuoteLine,
                                         false,
                                         null,
-                                        null
+                                        null,
+                                        allowAddPartsInXml: true
                     );
 
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;
