@@ -696,7 +696,7 @@ namespace WeltaRia.PKLibrary
 
             //CAI-519 currently only changes to "looser" comparer for Imperial but we may want to conform to same pitch for Metric where window dims
             //are generally more exact than Imperial inches...
-            if (DataAccess.BackendMeasurementType == ManufacturerMeasurementTypes.IMPERIAL)
+            if (DataAccess.BackendMeasurementType == ManufacturerMeasurementTypes.Imperial)
             {
                 equalityTolerance = 0.01f;
             }

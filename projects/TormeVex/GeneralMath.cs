@@ -174,10 +174,39 @@ namespace TormeVex
             return EqualWithinTolerance(value1, value2, 0.00001);
         }
 
+        /// <summary>True when value1 is greater than value2 or agrees with it to five decimals.</summary>
+        public static bool GreaterThanOrEqualWithinFiveDecimals(double value1, double value2)
+        {
+            return value1 > value2 || EqualWithinFiveDecimals(value1, value2);
+        }
+
         /// <summary>True when the ranges start1..end1 and start2..end2 share more than a point.</summary>
         public static bool RangesOverlap(double start1, double end1, double start2, double end2)
         {
-            return Math.Min(start1, end1) < Math.Max(start2, end2) && Math.Min(start2, end2) < Math.Max(start1, end1);
+            return RangesOverlap(start1, end1, start2, end2, 0);
+        }
+
+        /// <summary>True when the ranges share more than tolerance.</summary>
+        public static bool RangesOverlap(double start1, double end1, double start2, double end2, double tolerance)
+        {
+            return Math.Min(start1, end1) + tolerance < Math.Max(start2, end2) && Math.Min(start2, end2) + tolerance < Math.Max(start1, end1);
+        }
+
+        /// <summary>
+        /// A backend value as the user sees it: converted between inches and millimetres when convert
+        /// is set, the two unit systems differ and the value is a length (uomConversion); then shown
+        /// as a fraction to the tolerance in imperial units, or as a number rounded to it in metric.
+        /// </summary>
+        public static string DoFrontEndConversion(bool convert, ManufacturerMeasurementTypes backendType, ManufacturerMeasurementTypes displayType, bool uomConversion, float tolerance, float value)
+        {
+            bool backendMetric = backendType == ManufacturerMeasurementTypes.Metric;
+            bool displayMetric = displayType == ManufacturerMeasurementTypes.Metric;
+            double shown = value;
+            if (convert && uomConversion && backendMetric != displayMetric)
+                shown = displayMetric ? value * 25.4 : value / 25.4;
+            if (displayMetric)
+                return Round(shown, tolerance).ToString(CultureInfo.InvariantCulture);
+            return ConvertDecimalToFraction(shown, tolerance);
         }
 
         /// <summary>

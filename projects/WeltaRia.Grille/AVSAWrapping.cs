@@ -9,7 +9,7 @@ using System.Collections.Generic;
 
 namespace WeltaRia
 {
-    public abstract class AVSAWrapping : AVSAObject
+    public abstract partial class AVSAWrapping : AVSAObject
     {
         /// <summary>A copy of the wrapping for another data access.</summary>
         public virtual AVSAWrapping Clone(WeltaRia.Data.IDataAccess dataAccess)

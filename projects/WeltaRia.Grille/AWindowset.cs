@@ -8,7 +8,7 @@ using System.Collections.Generic;
 namespace WeltaRia
 {
     /// <summary>A windowset of a window group: its windows and the wrappings that cover it.</summary>
-    public class AWindowset : AVSAObject, TormeVex.ProductGroups.ProductGroupInterface
+    public partial class AWindowset : AVSAObject, TormeVex.ProductGroups.ProductGroupInterface
     {
         public int WSID { get; set; }
 

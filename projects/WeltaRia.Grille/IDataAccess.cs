@@ -6,7 +6,7 @@ namespace WeltaRia.Data
     /// The PK database a model object or editor reads from; WeltaRia.Data's IAppDataAccess extends it
     /// and its LocalDataAccess and RemoteDataAccess implement it.
     /// </summary>
-    public interface IDataAccess
+    public partial interface IDataAccess
     {
         bool DebugMode { get; set; }
 

@@ -58,6 +58,9 @@ Public Class WindowGroupTests
             End Get
         End Property
 
+        Public ReadOnly Property BackendMeasurementType As TormeVex.ManufacturerMeasurementTypes = TormeVex.ManufacturerMeasurementTypes.Imperial Implements WeltaRia.Data.IDataAccess.BackendMeasurementType
+        Public ReadOnly Property UserMeasurementType As TormeVex.ManufacturerMeasurementTypes = TormeVex.ManufacturerMeasurementTypes.Imperial Implements WeltaRia.Data.IDataAccess.UserMeasurementType
+
         Public ReadOnly Property ProductGroups As Hashtable Implements WeltaRia.Data.IDataAccess.ProductGroups
             Get
                 Return New Hashtable

@@ -23,6 +23,8 @@ namespace WeltaRia.ZALRAZO.Tests
             public bool DebugMode { get; set; }
             public bool CreatingPKCache { get; set; }
             public int CurrentBrandID { get { return 0; } }
+            public TormeVex.ManufacturerMeasurementTypes BackendMeasurementType { get { return TormeVex.ManufacturerMeasurementTypes.Imperial; } }
+            public TormeVex.ManufacturerMeasurementTypes UserMeasurementType { get { return TormeVex.ManufacturerMeasurementTypes.Imperial; } }
             public Hashtable ProductGroups { get { return new Hashtable(); } }
             public string ConnectionString { get { return ""; } }
             public object GetGrilleAppClass(int GAI, string monikeranddll) { return null; }
