@@ -14,7 +14,7 @@ Imports TormeVex.VersionLedgers
 Imports TormeVex.CatNoTranslation
 Imports TormeVex.Brands
 
-Partial Public Class WindowsetInitialSetup : Inherits WeltaRia.GeneratedScript_Defaulting
+Partial Public Class WindowsetInitialSetup : Inherits GeneratedScript_Defaulting
 
     Public Overrides Function LoadWindowPKSerialization(ByVal window As WeltaRia.AWindow, ByVal windownode As XmlNode) As String
         'set group questions

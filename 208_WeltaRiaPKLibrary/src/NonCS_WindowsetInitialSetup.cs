@@ -2,7 +2,7 @@ using System.Collections.Generic;
 
 namespace WeltaRia.PKLibrary
 {
-    public class NonCS_WindowsetInitialSetup : VSAPKLibrary
+    public partial class NonCS_WindowsetInitialSetup : VSAPKLibrary
     {
         public virtual List<SubUnitTypes> GetSubUnitTypesToCreate(ref AWindow window)
         {
