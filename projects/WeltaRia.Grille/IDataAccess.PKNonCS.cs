@@ -9,5 +9,8 @@ namespace WeltaRia.Data
 
         /// <summary>The unit system the user chose to see sizes in (More >> Options).</summary>
         ManufacturerMeasurementTypes UserMeasurementType { get; }
+
+        /// <summary>The folder of the configurator's images, relative to the program's, which image names are appended to.</summary>
+        string ConfiguratorImagesRelativePath { get; }
     }
 }

@@ -25,6 +25,7 @@ namespace WeltaRia.ZALRAZO.Tests
             public int CurrentBrandID { get { return 0; } }
             public TormeVex.ManufacturerMeasurementTypes BackendMeasurementType { get { return TormeVex.ManufacturerMeasurementTypes.Imperial; } }
             public TormeVex.ManufacturerMeasurementTypes UserMeasurementType { get { return TormeVex.ManufacturerMeasurementTypes.Imperial; } }
+            public string ConfiguratorImagesRelativePath { get { return ""; } }
             public Hashtable ProductGroups { get { return new Hashtable(); } }
             public string ConnectionString { get { return ""; } }
             public object GetGrilleAppClass(int GAI, string monikeranddll) { return null; }
