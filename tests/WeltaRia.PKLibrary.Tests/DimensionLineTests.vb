@@ -76,6 +76,30 @@ Public Class DimensionLineTests
         Assert.Equal("S", hinging.CurrentAnswer.BackendName)
     End Sub
 
+    <Fact>
+    Public Sub WindowDrawingFromItsOwnLibraryNamesASectionECasementsOperationByItsHinging()
+        Dim drawing As Object = NewFactory().GetObject("pklibrary", "220", "WindowDrawing", 0)
+        Assert.Equal("WeltaRia.PKLibrary.WindowDrawing", drawing.GetType().FullName)
+        Dim hinging As New Question With {.BackendName = "Hinging"}
+        hinging.Answers.Add(New Answer With {.BackendName = "L"})
+        hinging.CurrentAnswer = hinging.Answers(0)
+        Dim group As New QuestionGroup With {.BackendName = "Unit"}
+        group.Questions.Add(hinging)
+        Dim oWindow As AWindow = New Window With {.ProductType = ProductTypes.SectionECasement}
+        oWindow.QuestionGroups.Add(group)
+        Dim info As New DrawingInformation
+
+        drawing.GetOperationParameters(oWindow, info)
+
+        ' The base names the operation by the hinging answer; a Section E casement spells it out.
+        Assert.Equal("L", info.Operation)
+        Assert.Equal("Left", info.Parameters("Operation").StringValue)
+        oWindow.ProductType = ProductTypes.SectionAwning2
+        info = New DrawingInformation
+        drawing.GetOperationParameters(oWindow, info)
+        Assert.Equal("L", info.Parameters("Operation").StringValue)
+    End Sub
+
     ''' <summary>The brand's data access as the configurator hands it to a library: inches, backend and user.</summary>
     Private Class ImperialDataAccess
         Implements WeltaRia.Data.IDataAccess
