@@ -11,7 +11,7 @@ namespace WeltaRia
     /// A window of a product selection: its question groups, its panes and its grille
     /// application and pattern.
     /// </summary>
-    public abstract partial class AWindow : AVSAObject, IMulled
+    public abstract class AWindow : AVSAObject, IMulled
     {
         public Guid ID { get; set; } = Guid.NewGuid();
         public QuestionGroupList QuestionGroups { get; set; } = new QuestionGroupList();
