@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
+using ZALDETIA.ItemMasterControl;
 using ZALDETIA.SchedulerNET.BarCoding;
 
 namespace ZALDETIA.SchedulerNET
@@ -39,6 +40,8 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Schedules", "Data Archive", () => new FormDataArchive(m_oDataAccess, m_oConfig));
             AddScreen("Purchasing", "Landed Cost Templates", () => { FormLandedCostTemplates form = new FormLandedCostTemplates(); form.Initialize(m_oDataAccess, m_oAppObject, Icon); return form; });
             AddScreen("Purchasing", "Vendor Discount Templates", () => { FormVendorDiscountTemplates form = new FormVendorDiscountTemplates(); form.Initialize(m_oDataAccess, Icon); return form; });
+            AddScreen("Purchasing", "Free On Board", () => new FormFreeOnBoard(Icon, m_oAppObject, m_oConfig, m_oDataAccess));
+            AddScreen("Purchasing", "PO Shipping Methods", () => new FormPOShippingMethod(Icon, m_oAppObject, m_oConfig, m_oDataAccess));
             AddScreen("Bar Coding", "Receive Parts", () => { FormReceiveParts form = new FormReceiveParts(); form.Initialize(m_oDataAccess, m_oConfig); return form; });
             AddScreen("Bar Coding", "Inventory Adjustment", () => { FormScanInventoryAdjustment form = new FormScanInventoryAdjustment(); if (form.Initialize(m_oDataAccess)) return form; form.Dispose(); return null; });
             AddScreen("Bar Coding", "Inventory Count", () => new FormScanInventoryCount(m_oDataAccess, m_oAppObject));

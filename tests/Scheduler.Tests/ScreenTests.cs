@@ -277,6 +277,32 @@ namespace ZALDETIA.SchedulerNET.Tests
             foreach (DataRow part in Parts.Rows)
                 Writes.Add("count " + InventoryCountID + " part " + part["InventoryCountPartID"] + ": " + part["PartCount"] + " in unit " + part["DisplayUnitOfMeasureID"]);
         }
+
+        public List<InventoryManager.FreeOnBoard> FreeOnBoard = new List<InventoryManager.FreeOnBoard>();
+        public List<int> FreeOnBoardOnOrders = new List<int>();
+
+        public override List<InventoryManager.FreeOnBoard> GetAllFreeOnBoard()
+        {
+            return FreeOnBoard;
+        }
+
+        public override bool SaveFreeOnBoard(InventoryManager.FreeOnBoard FOB)
+        {
+            Writes.Add("save free on board " + FOB.FOBID + " " + FOB.Name);
+            FOB.FOBID = 9;
+            return true;
+        }
+
+        public override bool IsExistFreeOnBoard(int FOBID)
+        {
+            return FreeOnBoardOnOrders.Contains(FOBID);
+        }
+
+        public override bool DeleteFreeOnBoard(InventoryManager.FreeOnBoard FOB)
+        {
+            Writes.Add("delete free on board " + FOB.FOBID);
+            return true;
+        }
     }
 
     /// <summary>The main window's screens, each made and set up through its own Initialize, on data handed in.</summary>
@@ -518,6 +544,32 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal("PO is not approved and can not be received", Find<Label>(receive, "lblFormStatus").Text);
                 Assert.Equal(Color.Red, Find<Panel>(receive, "panelFormStatus").BackColor);
             }
+        }
+
+        [Fact]
+        public void FreeOnBoardAddsANamedEntryAndRefusesToDeleteOneThatPurchaseOrdersName()
+        {
+            m_oData.User.SecurityXML = "<ZALDETIASecurity><TPFreeOnBoardAdd Value=\"1\" /><TPFreeOnBoardDelete Value=\"1\" /></ZALDETIASecurity>";
+            m_oData.FreeOnBoard.Add(new InventoryManager.FreeOnBoard { FOBID = 4, Name = "Origin" });
+            m_oData.FreeOnBoardOnOrders.Add(4);
+
+            using (Form freeOnBoard = (Form)m_oWindow.OpenScreen("Purchasing/Free On Board"))
+            {
+                ListView list = Find<ListView>(freeOnBoard, "lstDetail");
+                ToolBar toolBar = Find<ToolBar>(freeOnBoard, "toolBar1");
+                Action<string> click = text => typeof(ToolBar).GetMethod("OnButtonClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                    .Invoke(toolBar, new object[] { new ToolBarButtonClickEventArgs(toolBar.Buttons.Cast<ToolBarButton>().Single(b => b.Text == text)) });
+
+                MessageBoxCloser.Answer(() => click("Add"), dialog => { ((ItemMasterControl.FormAddFreeOnBoard)dialog).NameFOB = "Destination"; return DialogResult.OK; });
+                Assert.Equal(new[] { "Origin", "Destination" }, list.Items.Cast<ListViewItem>().Select(i => i.Text));
+                Assert.Equal(9, ((InventoryManager.FreeOnBoard)list.Items[1].Tag).FOBID);
+
+                list.Items[0].Selected = true;
+                List<string> said = MessageBoxCloser.Answer(() => click("Delete"), dialog => DialogResult.OK);
+                Assert.Contains("associated with existing purchase orders", said.Single());
+                Assert.Equal(2, list.Items.Count);
+            }
+            Assert.Equal(new[] { "save free on board 0 Destination" }, m_oData.Writes);
         }
     }
 }
