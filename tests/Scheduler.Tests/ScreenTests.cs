@@ -303,6 +303,25 @@ namespace ZALDETIA.SchedulerNET.Tests
             Writes.Add("delete free on board " + FOB.FOBID);
             return true;
         }
+
+        public List<InventoryManager.POShipMethod> ShipMethods = new List<InventoryManager.POShipMethod>();
+
+        public override List<InventoryManager.POShipMethod> GetAllPOShipMethod()
+        {
+            return ShipMethods;
+        }
+
+        public override bool SavePOShipMethod(InventoryManager.POShipMethod ShipMethod)
+        {
+            Writes.Add("save ship method " + ShipMethod.ShipMethodID + " " + ShipMethod.Name);
+            return true;
+        }
+
+        public override bool DeletePOShipMethod(InventoryManager.POShipMethod ShipMethod)
+        {
+            Writes.Add("delete ship method " + ShipMethod.ShipMethodID);
+            return true;
+        }
     }
 
     /// <summary>The main window's screens, each made and set up through its own Initialize, on data handed in.</summary>
@@ -546,6 +565,12 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
         }
 
+        private static void ClickToolBarButton(ToolBar ToolBar, string Text)
+        {
+            typeof(ToolBar).GetMethod("OnButtonClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                .Invoke(ToolBar, new object[] { new ToolBarButtonClickEventArgs(ToolBar.Buttons.Cast<ToolBarButton>().Single(b => b.Text == Text)) });
+        }
+
         [Fact]
         public void FreeOnBoardAddsANamedEntryAndRefusesToDeleteOneThatPurchaseOrdersName()
         {
@@ -557,19 +582,46 @@ namespace ZALDETIA.SchedulerNET.Tests
             {
                 ListView list = Find<ListView>(freeOnBoard, "lstDetail");
                 ToolBar toolBar = Find<ToolBar>(freeOnBoard, "toolBar1");
-                Action<string> click = text => typeof(ToolBar).GetMethod("OnButtonClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
-                    .Invoke(toolBar, new object[] { new ToolBarButtonClickEventArgs(toolBar.Buttons.Cast<ToolBarButton>().Single(b => b.Text == text)) });
 
-                MessageBoxCloser.Answer(() => click("Add"), dialog => { ((ItemMasterControl.FormAddFreeOnBoard)dialog).NameFOB = "Destination"; return DialogResult.OK; });
+                MessageBoxCloser.Answer(() => ClickToolBarButton(toolBar, "Add"), dialog => { ((ItemMasterControl.FormAddFreeOnBoard)dialog).NameFOB = "Destination"; return DialogResult.OK; });
                 Assert.Equal(new[] { "Origin", "Destination" }, list.Items.Cast<ListViewItem>().Select(i => i.Text));
                 Assert.Equal(9, ((InventoryManager.FreeOnBoard)list.Items[1].Tag).FOBID);
 
                 list.Items[0].Selected = true;
-                List<string> said = MessageBoxCloser.Answer(() => click("Delete"), dialog => DialogResult.OK);
+                List<string> said = MessageBoxCloser.Answer(() => ClickToolBarButton(toolBar, "Delete"), dialog => DialogResult.OK);
                 Assert.Contains("associated with existing purchase orders", said.Single());
                 Assert.Equal(2, list.Items.Count);
             }
             Assert.Equal(new[] { "save free on board 0 Destination" }, m_oData.Writes);
+        }
+
+        [Fact]
+        public void PurchaseOrderShipMethodsAreRenamedAndDeletedByTheListsEntries()
+        {
+            m_oData.ShipMethods.Add(new InventoryManager.POShipMethod { ShipMethodID = 2, Name = "Truck" });
+            m_oData.ShipMethods.Add(new InventoryManager.POShipMethod { ShipMethodID = 5, Name = "Air" });
+
+            using (Form shipMethods = (Form)m_oWindow.OpenScreen("Purchasing/PO Shipping Methods"))
+            {
+                ListView list = Find<ListView>(shipMethods, "lstDetail");
+                ToolBar toolBar = Find<ToolBar>(shipMethods, "toolBar1");
+                list.Items[0].Selected = true;
+                string shown = null;
+                List<string> said = MessageBoxCloser.Answer(() => ClickToolBarButton(toolBar, "Edit"), dialog =>
+                {
+                    ItemMasterControl.FormAddPOShippingMethod edit = (ItemMasterControl.FormAddPOShippingMethod)dialog;
+                    shown = edit.NameShipMethod;
+                    edit.NameShipMethod = "Freight truck";
+                    return DialogResult.OK;
+                });
+                Assert.Equal("Truck", shown);
+                Assert.Equal(new[] { "Edit PO Shipping Method" }, said);
+
+                list.Items[1].Selected = true;
+                ClickToolBarButton(toolBar, "Delete");
+                Assert.Equal(new[] { "Freight truck" }, list.Items.Cast<ListViewItem>().Select(i => i.Text));
+            }
+            Assert.Equal(new[] { "save ship method 2 Freight truck", "delete ship method 5" }, m_oData.Writes);
         }
     }
 }
