@@ -54,6 +54,16 @@ Partial Public Class SharedLibrary
             SourceQuestion.ValidateCurrentAnswer()
         End Sub
 
+        ''' <summary>The standard filtering of a question asked on SourceWindow (or on no window): it reads the question alone.</summary>
+        Public Overloads Shared Sub ApplyStandardFiltering(ByVal SourceQuestion As Question, ByVal SourceWindow As AWindow)
+            ApplyStandardFiltering(SourceQuestion)
+        End Sub
+
+        ''' <summary>The standard filtering of a dimension asked on SourceWindow (or on no window): it reads the dimension alone.</summary>
+        Public Overloads Shared Sub ApplyStandardFiltering(ByVal SourceDimension As Dimension, ByVal SourceWindow As AWindow)
+            ApplyStandardFiltering(SourceDimension)
+        End Sub
+
         ''' <summary>True when the size dimension holds a custom size: no call size answer matches its value.</summary>
         Public Shared Function CustomCallSize(ByVal SourceWindow As AWindow, ByVal SizeDimension As Dimension) As Boolean
             If SizeDimension Is Nothing Then Return True
