@@ -11,7 +11,7 @@ Public Class ClassFactoryTests
     ''' The factory as the configurator's data access starts it over the client folder: unversioned
     ''' PK DLLs (PK version -1), VB.NET compiled, no cache.
     ''' </summary>
-    Private Shared Function NewFactory() As TelvoTia
+    Friend Shared Function NewFactory() As TelvoTia
         Dim factory As New TelvoTia
         factory.Initialize(False, Nothing, BuildOutput, "Company", BuildOutput, Nothing, CompiledPKDLLTypes.VBNET, Nothing, Nothing,
                            -1, False, False, String.Empty, False, False, PKCacheLogLevels.None, False)
