@@ -28,7 +28,7 @@ namespace WeltaRia.Data
     /// <summary>
     /// Defines an interface for interacting with the Paradigm database for an application.
     /// </summary>
-    public interface IAppDataAccess : IDataAccess
+    public partial interface IAppDataAccess : IDataAccess
     {
         /// <summary>
         /// Gets security XML for the current user.

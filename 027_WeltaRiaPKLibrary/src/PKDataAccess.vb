@@ -33,6 +33,7 @@ Public Class PKDataAccess
         ''' </summary>
         Public Sub SetConnectionProperties(ByVal oLibrary As AVSALibrary)
             m_bRemote = oLibrary.RemoteMode
+            m_DataAccess = CType(oLibrary.DataAccess, WeltaRia.Data.IAppDataAccess)
 
                 If (m_bRemote) Then
                 m_SQLConnStr = oLibrary.DataAccess.ConnectionString

@@ -90,7 +90,7 @@ Partial Public Class Description
 
         ' Passing Nothing for the breakdown means AddToLeadTimeList records nothing, so only the
         ' total is computed.
-        Return GetLeadTimeCommonWithOptions(SourceCommon, BaseLeadTime, Nothing)
+        Return GetLeadTimeCommonWithOptions(SourceCommon, BaseLeadTime, CType(Nothing, Dictionary(Of CommonConstants.MilenixLeadTimeTypes, SortedDictionary(Of Integer, List(Of String)))))
 
     End Function
 

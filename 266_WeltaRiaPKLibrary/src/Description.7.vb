@@ -354,10 +354,10 @@ Partial Public Class Description
 		Next
 
 		'sort the list of GroupInfoMilenix
-		Dim tmpGroupList_Sort As Object = New clsSortDescrGroupInfoMilenix()
+		Dim tmpGroupList_Sort = New clsSortDescrGroupInfoMilenix()
 		groupInfoList.Sort(tmpGroupList_Sort)
 
-		Dim tmpQAList_Sort As Object = New clsSortDescrQAInfoMilenix()
+		Dim tmpQAList_Sort = New clsSortDescrQAInfoMilenix()
 		' The entries are sorted before the line text is assembled. The comparer's order
 		' therefore sets the order of the question/answer pairs within each line.
 		Desc_QAList_PerWindow.Sort(tmpQAList_Sort)

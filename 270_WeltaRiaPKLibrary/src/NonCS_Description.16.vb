@@ -705,7 +705,7 @@ Partial Public Class NonCS_Description
                     '------------------------------------------------
                     'Add all formatted Description Groups to Final Description
                     '------------------------------------------------
-                    CType(SourceCommon.ExtraFields, ArrayList).Add(New TormeVex.NameValue.clsNameValue("Description_" & DescriptionClass.StoreTo & "_" & clsDTemp.HeaderBackEndName, clsDTemp.FormattedGroupDescription))
+                    SourceCommon.ExtraFields.Add(New TormeVex.NameValue.clsNameValue("Description_" & DescriptionClass.StoreTo & "_" & clsDTemp.HeaderBackEndName, clsDTemp.FormattedGroupDescription))
 
                 End If
 

@@ -866,7 +866,7 @@ Partial Public Class NonCS_Description
             ' This is a linear scan using the VB = operator, where Nothing equals "". A Nothing
             ' Key therefore matches an item with an empty Name instead of throwing, as the base
             ' Contains would. Case sensitivity follows Option Compare.
-            For Each item In Me.Items
+            For Each item As Description In Me.Items
                 If item.Name = Key Then
                     Return True
                 End If
@@ -885,7 +885,7 @@ Partial Public Class NonCS_Description
         Public Function ContainsKey(ByVal Key As String) As Boolean
             ' This follows the same comparison rules as DescriptionList.ContainsKey, including
             ' Nothing matching an empty Name.
-            For Each item In Me.Items
+            For Each item As DescriptionSection In Me.Items
                 If item.Name = Key Then
                     Return True
                 End If

@@ -340,7 +340,7 @@ Partial Public Class NonCS_Description
                             newLine.Order = Convert.ToInt32(DescriptionFormatRecord.AttrValue)
                             newLine.Visible = True
                             newLine.EndOfLine = True
-                            newLine.DisplayType = VSAPKLibrary.ItemDisplayType.ValueOnly
+                            newLine.DisplayType = ItemDisplayType.ValueOnly
                             newLine.ValueDisplay = " "
                             newLine.KeyDisplay = "New Line"
                             'Creating section for partial description rule to add "New line" .
@@ -352,10 +352,10 @@ Partial Public Class NonCS_Description
                                 ' line.
                                 Dim sectionHeader As String = String.Concat("NewLine_", orderNumberValue)
                                 Dim descriptionSectionObject As New DescriptionSection(sectionHeader, sectionHeader, orderNumber)
-                                descriptionSectionObject.AddItem(sectionHeader, VSAPKLibrary.SegmentKeyType.Text, newLine)
+                                descriptionSectionObject.AddItem(sectionHeader, SegmentKeyType.Text, newLine)
                                 ' This indexes the first segment, so AddItem must leave at least
                                 ' one segment in the new section.
-                                descriptionSectionObject.Segments(0).KeyType = VSAPKLibrary.SegmentKeyType.Text
+                                descriptionSectionObject.Segments(0).KeyType = SegmentKeyType.Text
                                 ' The loop runs over OverallTable, not Sections, so adding a
                                 ' section here does not disturb the iteration. The new section
                                 ' only receives section settings from records that come after this

@@ -93,7 +93,7 @@ Partial Public Class NonCS_Description
             Dim curSection As DescriptionSection = SourceDescription.Sections.GetSectionByName(LookupSection + " - " + lookupWindowSet)
             If curSection IsNot Nothing Then
                 Dim curItems As IEnumerable(Of DescriptionItem) = From curitem As DescriptionItem In curSection.Segments.GetItemsByName(lookupWindowSet) _
-                                                                 Where ((searchItemName = String.Empty Or curitem.Name.ToUpper = searchItemName.ToUpper) And curitem.Visible = True) _
+                                                                 Where ((searchItemName = String.Empty Or curitem.KeyID.ToUpper = searchItemName.ToUpper) And curitem.Visible = True) _
                                                                  Select curitem
 
                 For Each curItem As DescriptionItem In curItems

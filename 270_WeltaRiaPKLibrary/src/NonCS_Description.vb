@@ -547,7 +547,7 @@ Partial Public Class NonCS_Description : Inherits VSAPKLibrary
         ModifyDescriptionSource(DescSource, SourceCommon)
 
         'Loads attribute data and converts DB formats to constants
-        Dim DataAccess As New ZALDETIA.PK30.Meta.PKDataAccess(SourceCommon.LibraryObject)
+        Dim DataAccess As New PKDataAccess(SourceCommon.LibraryObject)
         ' GenerateDescriptionsFromSource fills DescSource.GeneratedDescriptions, and the loop
         ' below reads it. So ModifyDescriptionSource must run before this call, and the
         ' copy-back must run after it.

@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>One attribute record of a product group: its three keys, value and dates.</summary>
-    public class FullAttributeRecord
+    public partial class FullAttributeRecord
     {
 
         public FullAttributeRecord(int groupID, string attr1, string attr2, string attr3, string attrValue)

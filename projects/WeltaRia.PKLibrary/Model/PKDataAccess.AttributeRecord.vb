@@ -27,3 +27,16 @@ Partial Public Class PKDataAccess
     End Class
 
 End Class
+
+Partial Public Class PKDataAccess
+
+    Private m_DataAccess As WeltaRia.Data.IAppDataAccess
+
+    ''' <summary>The library's data access, as the application's, whose attribute tables the descriptions load.</summary>
+    Public ReadOnly Property DataAccess As WeltaRia.Data.IAppDataAccess
+        Get
+            Return m_DataAccess
+        End Get
+    End Property
+
+End Class

@@ -1,0 +1,38 @@
+Imports WeltaRia
+Imports Xunit
+
+''' <summary>A pricing class of the PK library, loaded through the class factory, pricing from the brand's local database.</summary>
+Public Class PricingTests
+
+    Private Shared Sub Answer(ByVal window As AWindow, ByVal groupName As String, ByVal questionName As String, ByVal answerName As String)
+        Dim oGroup = window.QuestionGroups.Item(groupName)
+        If oGroup Is Nothing Then
+            oGroup = New QuestionGroup With {.BackendName = groupName}
+            window.QuestionGroups.Add(oGroup)
+        End If
+        oGroup.Questions.Add(New Question With {.BackendName = questionName, .QuestionType = QuestionTypes.Standard_Question, .CurrentAnswer = New Answer With {.BackendName = answerName}})
+    End Sub
+
+    <Fact>
+    Public Sub TheLiftSlideEdgePullIsPricedFromTheAttributePricingTableOfItsPocketSide()
+        Using database As New LocalDatabase(
+                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+                "INSERT INTO AttrPricing VALUES (0, 'Hardware - Lift-Slide Edge Pull 2017', 'Yes', '', 145.5, NULL)")
+            Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1016", "Pricing_JK_2021", 0), WeltaRia.PKLibrary.Pricing_JK_2021)
+            DirectCast(pricing, AVSAObject).DataAccess = database.Open()
+            Dim unit As New Window
+            Answer(unit, "Unit", "Pocket", "Pocket on Left - ISV")
+            Answer(unit, "Hardware-Accessories", "Edge Pull", "Yes")
+
+            Dim found As Boolean
+            Assert.Equal(145.5F, pricing.CustomValue("ReturnLSEdgePullPriceBase", New VSACommon, unit, found))
+            Assert.True(found)
+
+            ' Without a pocket the edge pull isn't applied and nothing is priced.
+            unit.QuestionGroups.Item("Unit").Questions.Item("Pocket").CurrentAnswer = New Answer With {.BackendName = "No Pocket"}
+            Assert.Equal(0F, pricing.CustomValue("ReturnLSEdgePullPriceBase", New VSACommon, unit, found))
+        End Using
+    End Sub
+
+End Class
