@@ -115,7 +115,10 @@ namespace TormeVex
         Pattern,
         PatternCode,
         Program,
-        SystemDefault
+        SystemDefault,
+        FLOW,
+        ABY_BOTH_STACK_W_FIRST,
+        Unanswered = UnAnswered
     }
 
     /// <summary>

@@ -10,6 +10,7 @@ namespace TormeVex
         e_HardStop,
         e_Warning,
         LineCanceled,
-        None
+        None,
+        ST_NO_STOP
     }
 }

@@ -9,7 +9,7 @@ using TormeVex.ProductGroups;
 
 namespace WeltaRia
 {
-    public class AMullWindowGroup : AVSAObject
+    public partial class AMullWindowGroup : AVSAObject
     {
         public AVSAWrapping WrappingDLL { get; set; }
 

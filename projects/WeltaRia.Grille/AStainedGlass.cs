@@ -7,7 +7,7 @@ namespace WeltaRia
     /// A stained-glass design of a window: its glass layers (SGLayer), clusters (ClusterLayer) and the
     /// caming, box channel, spacer and backer that hold them. The configurator's stained glass derives from it.
     /// </summary>
-    public abstract class AStainedGlass
+    public abstract partial class AStainedGlass
     {
         public SGUnitType UnitType { get; set; }
         public ConfigurationStatus Status { get; set; }

@@ -24,7 +24,7 @@ namespace WeltaRia
         public MullList Mulls { get; set; } = new MullList();
 
         /// <summary>The line items a PK library adds to this one (their own commons).</summary>
-        public List<AVSACommon> AdditionalLines { get; set; } = new List<AVSACommon>();
+        public ModelArrayList<AVSACommon> AdditionalLines { get; set; } = new ModelArrayList<AVSACommon>();
 
         public Guid ID { get; set; } = Guid.NewGuid();
 

@@ -11,7 +11,7 @@ namespace WeltaRia
     /// The PK library that the program loads and hands to each script class it creates: runs a
     /// library function by name, or a function of a numbered PK library class.
     /// </summary>
-    public abstract class AVSALibrary : AVSAObject
+    public abstract partial class AVSALibrary : AVSAObject
     {
         public abstract object RunFunction(string FunctionName, params object[] Parameters);
 

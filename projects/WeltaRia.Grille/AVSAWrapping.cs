@@ -23,7 +23,7 @@ namespace WeltaRia
 
         public List<AWindow> Windows { get; } = new List<AWindow>();
 
-        public List<AWindowset> WindowSets { get; } = new List<AWindowset>();
+        public ModelArrayList<AWindowset> WindowSets { get; } = new ModelArrayList<AWindowset>();
 
         public int WrapID { get; set; }
 

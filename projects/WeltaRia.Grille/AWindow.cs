@@ -11,7 +11,7 @@ namespace WeltaRia
     /// A window of a product selection: its question groups, its panes and its grille
     /// application and pattern.
     /// </summary>
-    public abstract class AWindow : AVSAObject, IMulled
+    public abstract partial class AWindow : AVSAObject, IMulled
     {
         public Guid ID { get; set; } = Guid.NewGuid();
         public QuestionGroupList QuestionGroups { get; set; } = new QuestionGroupList();
@@ -248,8 +248,8 @@ namespace WeltaRia
         public MullList TopMulls { get; set; } = new MullList();
         public MullList BottomMulls { get; set; } = new MullList();
 
-        public Mull LeftMull { get { return LeftMulls.Count > 0 ? LeftMulls[0] : null; } }
-        public Mull RightMull { get { return RightMulls.Count > 0 ? RightMulls[0] : null; } }
+        public Mull LeftMull { get { return LeftMulls.Count > 0 ? LeftMulls[0] : null; } set { SetMull(LeftMulls, value); } }
+        public Mull RightMull { get { return RightMulls.Count > 0 ? RightMulls[0] : null; } set { SetMull(RightMulls, value); } }
         public Mull TopMull { get { return TopMulls.Count > 0 ? TopMulls[0] : null; } }
         public Mull BottomMull { get { return BottomMulls.Count > 0 ? BottomMulls[0] : null; } }
 

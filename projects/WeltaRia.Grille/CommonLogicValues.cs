@@ -27,6 +27,7 @@ namespace WeltaRia
         Visibility_Executed,
         Visible,
         AlwaysDisplay,
-        Yes
+        Yes,
+        ufPercentP
     }
 }

@@ -5,6 +5,7 @@ namespace WeltaRia
     {
         NoSizes,
         OneOrMoreSizes,
-        Independent
+        Independent,
+        CanCallSize
     }
 }

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace WeltaRia
 {
     /// <summary>The grille questions of a window.</summary>
-    public class GrilleQuestionGroup
+    public partial class GrilleQuestionGroup
     {
 
         public int ID { get; set; }

@@ -15,6 +15,7 @@ namespace WeltaRia
         None,
         Parallel,
         pkOrientationHorizontal,
-        VerticalMull
+        VerticalMull,
+        NONE_SET
     }
 }

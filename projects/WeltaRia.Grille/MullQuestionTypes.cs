@@ -6,6 +6,7 @@ namespace WeltaRia
         NumberEntry,
         AnswerBased,
         Float,
-        MCHoriz
+        MCHoriz,
+        SELECTIONLIST
     }
 }

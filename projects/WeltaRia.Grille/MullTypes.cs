@@ -144,6 +144,10 @@ namespace WeltaRia
         vsaMullFixed,
         vsaMullNone,
         vsaMullVertical,
-        WindowMull
+        WindowMull,
+        CB,
+        MID,
+        NEAR_CABINET,
+        TB
     }
 }

@@ -108,6 +108,7 @@ namespace WeltaRia
         TractionSMG,
         TripleSideBySide,
         twopiecethumb,
-        Wall
+        Wall,
+        ufNull
     }
 }

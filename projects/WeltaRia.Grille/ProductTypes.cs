@@ -534,6 +534,7 @@ namespace WeltaRia
         WindquestFixed,
         WindquestSingleHungCasementCombo,
         WoodDoubleHungBay,
-        WoodSingleHungBay
+        WoodSingleHungBay,
+        ufNone
     }
 }

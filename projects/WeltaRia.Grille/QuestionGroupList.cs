@@ -7,7 +7,7 @@ using System.Collections.Generic;
 
 namespace WeltaRia
 {
-    public class QuestionGroupList : List<QuestionGroup>
+    public partial class QuestionGroupList : List<QuestionGroup>
     {
         /// <summary>The group with this back-end name, or null.</summary>
         public QuestionGroup this[string BackendName]

@@ -211,6 +211,7 @@ namespace WeltaRia
         Vent,
         Vertical_Sash,
         Window,
-        Windowset
+        Windowset,
+        ufNormal
     }
 }

@@ -63,6 +63,7 @@ namespace WeltaRia
         UnitDimension,
         UpDown,
         VerticalMeetingEdge,
-        WindowTipToTip
+        WindowTipToTip,
+        NotSet
     }
 }

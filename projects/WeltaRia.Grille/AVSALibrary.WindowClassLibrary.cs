@@ -1,0 +1,40 @@
+using System.Xml;
+using WeltaRia.WebServicesCommon;
+
+namespace WeltaRia
+{
+    /// <summary>
+    /// The hooks a PK library overrides around the window classes' mulling and serialization
+    /// (part 112 calls them): the model itself changes and writes nothing more in them.
+    /// </summary>
+    public abstract partial class AVSALibrary
+    {
+        public virtual void BeforeChangeMullWidth(Mull OldMull, Mull NewMull, AWindowGroup SourceWindowGroup, AWindowset SourceWindowSet)
+        {
+        }
+
+        public virtual void BeforeChangeMullType(Mull OldMull, Mull NewMull, AWindowGroup SourceWindowGroup, AWindowset SourceWindowSet)
+        {
+        }
+
+        public virtual string GetMullPKSerialization(Mull mull, XmlWriter XmlWriter, bool ForStandard, bool ForHashCode, PKSerializationParams SerParams)
+        {
+            return string.Empty;
+        }
+
+        public virtual string GetWindowPKSerialization(AWindow window, XmlWriter XmlWriter, bool ForStandard, bool ForHashCode, PKSerializationParams SerParams)
+        {
+            return string.Empty;
+        }
+
+        public virtual string GetWindowsetPKSerialization(AWindowset windowset, XmlWriter XmlWriter, bool ForStandard, bool ForHashCode, PKSerializationParams SerParams)
+        {
+            return string.Empty;
+        }
+
+        public virtual string GetWindowGroupPKSerialization(AWindowGroup windowgroup, XmlWriter XmlWriter, bool ForStandard, bool ForHashCode, PKSerializationParams SerParams)
+        {
+            return string.Empty;
+        }
+    }
+}

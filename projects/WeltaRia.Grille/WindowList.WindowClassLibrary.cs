@@ -1,0 +1,20 @@
+namespace WeltaRia
+{
+    public partial class WindowList
+    {
+        /// <summary>
+        /// The flanker call-size values, as part 112's window set reaches them through its windows
+        /// (Windows.FlankerCallSizeAvailability.CanCallSize).
+        /// </summary>
+        public FlankerCallSizeAvailabilityValues FlankerCallSizeAvailability { get; } = new FlankerCallSizeAvailabilityValues();
+    }
+
+    public class FlankerCallSizeAvailabilityValues
+    {
+        /// <summary>Flankers can be call-sized: the default a window set's serialization leaves out.</summary>
+        public FlankerCallSizeAvailability CanCallSize
+        {
+            get { return WeltaRia.FlankerCallSizeAvailability.CanCallSize; }
+        }
+    }
+}

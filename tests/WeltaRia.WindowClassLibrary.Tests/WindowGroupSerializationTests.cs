@@ -1,0 +1,105 @@
+using System;
+using System.IO;
+using System.Xml;
+using TormeVex;
+using WeltaRia;
+using WeltaRia.WebServicesCommon;
+using Xunit;
+
+namespace WeltaRia.WindowClassLibrary.Tests
+{
+    public class WindowGroupSerializationTests
+    {
+        private readonly ParadigmPlusAppConfig m_oConfig = new ParadigmPlusAppConfig(string.Empty, Path.GetTempPath());
+        private readonly VSALibrary m_oLibrary = new VSALibrary();
+
+        /// <summary>A group of one window set 72 by 48, two windows side by side and a 2 inch vertical mull between them.</summary>
+        private WindowGroup MakeGroup(out Windowset set, out Mull mull)
+        {
+            WindowGroup group = new WindowGroup { LibraryObject = m_oLibrary, ParadigmPlusAppConfig = m_oConfig };
+            set = new Windowset { LibraryObject = m_oLibrary, ParadigmPlusAppConfig = m_oConfig, WSID = 7, Name = "Twin", DisplayName = "Twin", SeriesName = "S100", Width = 72f, Height = 48f, NumberWide = 2, NumberHigh = 1 };
+            set.ParentWindowGroup = group;
+            group.WindowSets.Add(set);
+            set.Dimensions.Add(new Dimension { DimensionID = Guid.NewGuid(), BackendName = "Width", Value = 72f });
+            mull = new Mull(MullOrientations.Vertical) { MullID = Guid.NewGuid(), Value = 2f, Width = 2f, Height = 48f, StartX = 35f, MullType = MullTypes.MULL };
+            set.mulls.Add(mull);
+            for (int i = 0; i < 2; i++)
+            {
+                Window window = new Window { LibraryObject = m_oLibrary, ParadigmPlusAppConfig = m_oConfig, ParentWindowset = set, WID = i + 1 };
+                Question color = new Question { QuestionID = Guid.NewGuid(), BackendName = "Color", DisplayName = "Color" };
+                color.Answers.Add(new Answer { ID = Guid.NewGuid(), BackendName = "White", DisplayName = "White" });
+                color.Answers.Add(new Answer { ID = Guid.NewGuid(), BackendName = "Tan", DisplayName = "Tan" });
+                color.CurrentAnswer = color.Answers[i];
+                QuestionGroup options = new QuestionGroup { ID = Guid.NewGuid(), Name = "Options", BackendName = "Options" };
+                options.Questions.Add(color);
+                window.QuestionGroups.Add(options);
+                window.Dimensions = new DimensionList { new Dimension { DimensionID = Guid.NewGuid(), BackendName = "Width", Value = 35f } };
+                window.GridPositions.Add(new GridPosition(0, i));
+                set.Windows.Add(window);
+            }
+            ((AWindow)set.Windows[0]).RightMulls.Add(mull);
+            ((AWindow)set.Windows[1]).LeftMulls.Add(mull);
+            set.FillWindowsWrap();
+            return group;
+        }
+
+        [Fact]
+        public void SavedGroupLoadsBackEqual()
+        {
+            WindowGroup group = MakeGroup(out Windowset set, out Mull mull);
+            string xml = group.GetSerialization(false, false, 1, new PKSerializationParams());
+
+            WindowGroup loaded = new WindowGroup { LibraryObject = m_oLibrary, ParadigmPlusAppConfig = m_oConfig };
+            loaded.LoadSerialization(xml, false);
+
+            Assert.Single(loaded.WindowSets);
+            AWindowset loadedSet = loaded.WindowSets[0];
+            Assert.Equal(set.ID, loadedSet.ID);
+            Assert.Equal(2, loadedSet.Windows.Count);
+            for (int i = 0; i < 2; i++)
+            {
+                AWindow original = set.Windows[i], copy = loadedSet.Windows[i];
+                Question answered = copy.QuestionGroups[0].Questions[0];
+                Assert.Equal(original.QuestionGroups[0].Questions[0].CurrentAnswer.ID, answered.CurrentAnswer.ID);
+                Assert.Equal(original.QuestionGroups[0].Questions[0].CurrentAnswer.DisplayName, answered.CurrentAnswer.DisplayName);
+                Assert.Equal(original.Dimensions[0].Value, copy.Dimensions[0].Value);
+                Assert.Equal(original.Width, copy.Width);
+            }
+            Assert.Equal(72f, loadedSet.Dimensions[0].Value);
+            Mull loadedMull = loadedSet.mulls[0];
+            Assert.Equal(mull.MullID, loadedMull.MullID);
+            Assert.Equal(mull.StartX, loadedMull.StartX);
+            Assert.Equal(mull.Value, loadedMull.Value);
+            Assert.Same(loadedMull, loadedSet.Windows[0].RightMull);
+            Assert.Same(loadedMull, loadedSet.Windows[1].LeftMull);
+            Assert.Equal(xml, loaded.GetSerialization(false, false, 1, new PKSerializationParams()));
+        }
+
+        [Fact]
+        public void MovingTheMullRecomputesTheWindowWidths()
+        {
+            WindowGroup group = MakeGroup(out Windowset set, out Mull mull);
+            Assert.Equal(35f, set.Windows[0].Width);
+
+            set.SetVerticalMull(mull.MullID, 4f, MullTypes.MULL, false);
+
+            Assert.Equal(4f, mull.Width);
+            Assert.Equal(AnsweredBy.FLOW, mull.MullValueAnsweredBy);
+            Assert.Equal(34f, set.Windows[0].Width);
+            Assert.Equal(34f, set.Windows[1].Width);
+            Assert.Equal(38f, set.Windows[1].StartX);
+            Assert.Single(group.mullWindowGroups);
+        }
+
+        [Fact]
+        public void MalformedOrForeignDocumentIsRefused()
+        {
+            WindowGroup group = MakeGroup(out Windowset set, out Mull mull);
+
+            Assert.Throws<XmlException>(() => group.LoadSerialization("<windowgroup><windowsets>", false));
+            Assert.Throws<XmlException>(() => group.LoadSerialization("<quote><windowsets /></quote>", false));
+            Assert.Single(group.WindowSets);
+            Assert.Equal(2, set.Windows.Count);
+        }
+    }
+}
