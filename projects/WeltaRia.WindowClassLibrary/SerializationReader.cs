@@ -124,7 +124,7 @@ namespace WeltaRia
             m.MullOptionAnsweredBy = Enum(node, "mulloptionansweredby", unanswered);
             m.MullMirrorAnsweredBy = Enum(node, "mullmirroransweredby", unanswered);
             m.VisualIndicator = Text(node, "visualindicator") ?? m.VisualIndicator;
-            m.Orientation = Enum(node, "mullorientation", m.Orientation);
+            m.Orientation = Enum(node, "mullorientation", MullOrientations.NONE_SET);
             m.MullType = Enum(node, "mulltype", m.MullType);
             m.Value = Float(node, "value", m.Value);
             m.StartX = Float(node, "startx", 0f);

@@ -73,7 +73,7 @@ namespace WeltaRia
                 ReadQuestion(q, question, AnsweredBy.Unanswered);
             }
             foreach (XmlNode m in Items(node, "mulls", "mull"))
-                ReadMull(m, mulls, AnsweredBy.Unanswered).Orientation = Enum(m, "mullorientation", MullOrientations.Vertical);
+                ReadMull(m, mulls, AnsweredBy.Unanswered);
             LinkMulls(node, "leftmulls", "leftmull", LeftMulls, mulls);
             LinkMulls(node, "rightmulls", "rightmull", RightMulls, mulls);
             DimensionList tipToTip = new DimensionList();
