@@ -132,7 +132,10 @@ namespace TormeVex
         Standards,
         UserAnswer,
         ValidateSpecifyPattern,
-        wpDefaultValue
+        wpDefaultValue,
+        FLOW,
+        ABY_BOTH_STACK_W_FIRST,
+        Unanswered = UnAnswered
     }
 
     /// <summary>

@@ -6,9 +6,6 @@ namespace WeltaRia
         public AWindow window { get; set; }
         public AGrilleApp Grilleapp { get; set; }
 
-        /// <summary>The connection points picked for the pattern in the grille wizard.</summary>
-        public System.Collections.Generic.List<Point> SelectedConnectionPoints { get; set; } = new System.Collections.Generic.List<Point>();
-
         /// <summary>The primes the pattern draws (its bars, its image).</summary>
         public ZALDETIA.Controls.RenderControl.Primes.PrimeContainer oPC { get; set; } = new ZALDETIA.Controls.RenderControl.Primes.PrimeContainer();
 

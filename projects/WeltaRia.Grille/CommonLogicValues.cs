@@ -28,6 +28,7 @@ namespace WeltaRia
         Visible,
         AlwaysDisplay,
         Yes,
-        SkipValidationContinueLogic
+        SkipValidationContinueLogic,
+        ufPercentP
     }
 }

@@ -26,6 +26,10 @@ Public Class RectanglePatternTests
     Private Class TestDataAccess
         Implements WeltaRia.Data.IDataAccess
 
+        Public ReadOnly Property BackendMeasurementType As TormeVex.ManufacturerMeasurementTypes = TormeVex.ManufacturerMeasurementTypes.Imperial Implements WeltaRia.Data.IDataAccess.BackendMeasurementType
+        Public ReadOnly Property UserMeasurementType As TormeVex.ManufacturerMeasurementTypes = TormeVex.ManufacturerMeasurementTypes.Imperial Implements WeltaRia.Data.IDataAccess.UserMeasurementType
+        Public ReadOnly Property ConfiguratorImagesRelativePath As String = "" Implements WeltaRia.Data.IDataAccess.ConfiguratorImagesRelativePath
+
         Public Function GetMullWindowGroupClass(ByVal ID As Integer) As Object Implements WeltaRia.Data.IDataAccess.GetMullWindowGroupClass
             Return Nothing
         End Function
