@@ -14,6 +14,11 @@ namespace WeltaRia
 
         public abstract bool Conforms(AWindowGroup windowGroup, out string message, out int failedRecordCount);
 
-        public abstract bool ValidateParameters(out string message);
+        /// <summary>A rule that takes no parameters has none to refuse.</summary>
+        public virtual bool ValidateParameters(out string message)
+        {
+            message = string.Empty;
+            return true;
+        }
     }
 }

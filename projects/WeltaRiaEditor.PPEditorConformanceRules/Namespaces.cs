@@ -1,0 +1,2 @@
+// The regex rules import zaldetia.asicommon.Library; they use none of its types, and no part holds it.
+namespace zaldetia.asicommon.Library { }
