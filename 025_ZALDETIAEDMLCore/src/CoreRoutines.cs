@@ -17,7 +17,7 @@ using System.Windows.Forms;
 using System.Xml;
 using WeltaRia;
 using WeltaRia.PKLibrary;
-using WeltaRia.PKLibrary.SharedLibrary;
+using static WeltaRia.PKLibrary.SharedLibrary;
 using ZALDETIA.EDMLCore.Elements.Component;
 using ZALDETIA.EDMLCore.Elements.Model;
 using ZALDETIA.EDMLCore.Elements.Property;
@@ -444,7 +444,7 @@ namespace ZALDETIA.EDMLCore
 			{
 				foreach (ZALDETIA.Controls.RenderControl.Primes.LayerContainer oLC in oPC.oLayers)
 				{
-					foreach (ZALDETIA.Controls.RenderControl.Primes.APrime oAP in oLC.oPrimes)
+					foreach (ZALDETIA.Controls.RenderControl.Primes.IDrawItems oAP in oLC.oPrimes)
 					{
 						// Primes with no matching component come back null and are skipped. Order
 						// follows container, then layer, then prime.

@@ -108,11 +108,11 @@ namespace ZALDETIA.EDMLCore.Elements.Component.LineComponent
                     ((StartPointEndPointLineComponent)RetValue).ID = this.ID;
                     ((StartPointEndPointLineComponent)RetValue).LinkStartPointToLastEndPoint = this.LinkStartPointToLastEndPoint;
                     ((StartPointEndPointLineComponent)RetValue).StartPoint =
-                        new TwoDimensionalPoint(new StaticValue("0", ValueTypes.Double.ToString()), 
-                                                new StaticValue("0", ValueTypes.Double.ToString()));
+                        new TwoDimensionalPoint(new StaticValue("0", StandardValueTypes.Double.ToString()), 
+                                                new StaticValue("0", StandardValueTypes.Double.ToString()));
                     ((StartPointEndPointLineComponent)RetValue).EndPoint =
-                        new TwoDimensionalPoint(new StaticValue("0", ValueTypes.Double.ToString()),
-                                                new StaticValue("0", ValueTypes.Double.ToString()));
+                        new TwoDimensionalPoint(new StaticValue("0", StandardValueTypes.Double.ToString()),
+                                                new StaticValue("0", StandardValueTypes.Double.ToString()));
                     break;
                 case LineComponentTypes.StartPointLengthAngle:
                     RetValue = new StartPointLengthAngleLineComponent();
@@ -120,18 +120,18 @@ namespace ZALDETIA.EDMLCore.Elements.Component.LineComponent
                     ((StartPointLengthAngleLineComponent)RetValue).ID = this.ID;
                     ((StartPointLengthAngleLineComponent)RetValue).LinkStartPointToLastEndPoint = this.LinkStartPointToLastEndPoint;
                     ((StartPointLengthAngleLineComponent)RetValue).StartPoint =
-                        new TwoDimensionalPoint(new StaticValue("0", ValueTypes.Double.ToString()),
-                                                new StaticValue("0", ValueTypes.Double.ToString()));
-                    ((StartPointLengthAngleLineComponent)RetValue).Length = new StaticValue("0", ValueTypes.Double.ToString());
-                    ((StartPointLengthAngleLineComponent)RetValue).Angle = new StaticValue("0", ValueTypes.Double.ToString());
+                        new TwoDimensionalPoint(new StaticValue("0", StandardValueTypes.Double.ToString()),
+                                                new StaticValue("0", StandardValueTypes.Double.ToString()));
+                    ((StartPointLengthAngleLineComponent)RetValue).Length = new StaticValue("0", StandardValueTypes.Double.ToString());
+                    ((StartPointLengthAngleLineComponent)RetValue).Angle = new StaticValue("0", StandardValueTypes.Double.ToString());
                     break;
                 case LineComponentTypes.LastPointLengthAngle:
                     RetValue = new LastPointLengthAngleLineComponent();
                     RetValue.UniqueID = this.UniqueID;
                     ((LastPointLengthAngleLineComponent)RetValue).ID = this.ID;
                     ((LastPointLengthAngleLineComponent)RetValue).LinkStartPointToLastEndPoint = this.LinkStartPointToLastEndPoint;
-                    ((LastPointLengthAngleLineComponent)RetValue).Length = new StaticValue("0", ValueTypes.Double.ToString());
-                    ((LastPointLengthAngleLineComponent)RetValue).Angle = new StaticValue("0", ValueTypes.Double.ToString());
+                    ((LastPointLengthAngleLineComponent)RetValue).Length = new StaticValue("0", StandardValueTypes.Double.ToString());
+                    ((LastPointLengthAngleLineComponent)RetValue).Angle = new StaticValue("0", StandardValueTypes.Double.ToString());
                     break;
                 default:
                     break;

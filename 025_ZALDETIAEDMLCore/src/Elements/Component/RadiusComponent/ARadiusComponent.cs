@@ -4,7 +4,7 @@ using System.Xml;
 using ZALDETIA.Controls.RenderControl.Primes;
 using ZALDETIA.EDMLCore.Elements.Point;
 using ZALDETIA.EDMLCore.Elements.Value;
-using WeltaRia.PKLibrary.SharedLibrary;
+using static WeltaRia.PKLibrary.SharedLibrary;
 
 namespace ZALDETIA.EDMLCore.Elements.Component.RadiusComponent;
 

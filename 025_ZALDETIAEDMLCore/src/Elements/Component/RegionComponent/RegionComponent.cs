@@ -137,10 +137,10 @@ namespace ZALDETIA.EDMLCore.Elements.Component.RegionComponent
 				// Items with a component type other than line or radius are skipped.
 				switch (_item.ComponentType)
 				{
-					case WeltaRia.PKLibrary.ComponentTypes.LineComponent:
+					case WeltaRia.PKLibrary.ComponentTypes.Line:
 						Components.Add(LineComponent.ALineComponent.GetFromZALDETIAPrime(((WeltaRia.PKLibrary.LineComponent)_item).GeneratePrime()));
 						break;
-					case WeltaRia.PKLibrary.ComponentTypes.RadiusComponent:
+					case WeltaRia.PKLibrary.ComponentTypes.Radius:
 						Components.Add(RadiusComponent.ARadiusComponent.GetFromZALDETIAPrime(((WeltaRia.PKLibrary.RadiusComponent)_item).GeneratePrime()));
 						break;
 				}

@@ -1,0 +1,116 @@
+using System.CodeDom;
+using System.Xml;
+using ZALDETIA.EDMLCore.Elements.Property;
+
+namespace ZALDETIA.EDMLCore.Elements.Value
+{
+    /// <summary>
+    /// A value bound to a property of a model: the property, and the model that holds it
+    /// ("[CURRENT]" for the model being generated, else the name of its member holding the model).
+    /// </summary>
+    public class PropertyBindingValue : AValue
+    {
+        public new const string EDMLRootNodeName = "PropertyBindingValue";
+        public const string CurrentModel = "[CURRENT]";
+
+        private AProperty oProperty;
+        private string sModel = CurrentModel;
+
+        public PropertyBindingValue() { }
+
+        public PropertyBindingValue(AProperty NewProperty, string NewModel)
+        {
+            oProperty = NewProperty;
+            sModel = NewModel;
+        }
+
+        public AProperty Property
+        {
+            get { return oProperty; }
+            set { oProperty = value; OnPropertyChanged("Property"); }
+        }
+
+        public string Model
+        {
+            get { return sModel; }
+            set { sModel = value; OnPropertyChanged("Model"); }
+        }
+
+        public override ValueTypes Type
+        {
+            get { return ValueTypes.PropertyBinding; }
+        }
+
+        public override void Copy(object SourceObject)
+        {
+            base.Copy(SourceObject);
+            PropertyBindingValue TypedObject = (PropertyBindingValue)SourceObject;
+            this.oProperty = TypedObject.oProperty;
+            this.sModel = TypedObject.sModel;
+        }
+
+        public override void DeepCopy(object SourceObject)
+        {
+            base.DeepCopy(SourceObject);
+            PropertyBindingValue TypedObject = (PropertyBindingValue)SourceObject;
+            this.oProperty = TypedObject.oProperty != null ? (AProperty)TypedObject.oProperty.DeepClone() : null;
+            this.sModel = TypedObject.sModel;
+        }
+
+        public override void LoadFromEDML(XmlElement SourceNode)
+        {
+            if (SourceNode.ParentNode != null && SourceNode.ParentNode.NodeType == XmlNodeType.Element)
+                base.LoadFromEDML((XmlElement)SourceNode.ParentNode);
+            if (SourceNode.Name == EDMLRootNodeName)
+            {
+                this.Model = SourceNode.GetAttribute("Model");
+                foreach (XmlElement oNode in SourceNode.ChildNodes)
+                    if (oNode.Name == "Property")
+                        this.Property = AProperty.GetFromEDML((XmlElement)oNode.FirstChild);
+            }
+        }
+
+        public override XmlElement GenerateEDML(XmlDocument ParentDocument, XmlNode ParentNode)
+        {
+            XmlElement NewNode = base.GenerateEDML(ParentDocument, ParentNode);
+            XmlElement Me = ParentDocument.CreateElement(EDMLRootNodeName);
+            Me.SetAttribute("Model", this.Model);
+            if (this.Property != null)
+            {
+                Me.AppendChild(ParentDocument.CreateElement("Property"));
+                Me.LastChild.AppendChild(this.Property.GenerateEDML(ParentDocument, Me.LastChild));
+            }
+            NewNode.AppendChild(Me);
+            return NewNode;
+        }
+
+        /// <summary>The property's member (a property is generated under its ID) on the model.</summary>
+        public override CodeExpression GenerateExpression()
+        {
+            CodeExpression oModel = new CodeThisReferenceExpression();
+            if (!string.IsNullOrEmpty(this.Model) && this.Model != CurrentModel)
+                oModel = new CodeFieldReferenceExpression(oModel, this.Model);
+            return new CodePropertyReferenceExpression(oModel, this.Property.ID);
+        }
+
+        public override string GetValue()
+        {
+            return this.Property == null ? "" : this.Property.ID;
+        }
+
+        public override string GetValueType()
+        {
+            return this.Property == null ? "" : this.Property.ValueType;
+        }
+
+        public override bool IsElementValid(ref string ValidationErrorMessage)
+        {
+            if (this.Property == null || string.IsNullOrEmpty(this.Property.ID))
+            {
+                ValidationErrorMessage += "\r\nA property binding needs the property it is bound to.";
+                return false;
+            }
+            return base.IsElementValid(ref ValidationErrorMessage);
+        }
+    }
+}

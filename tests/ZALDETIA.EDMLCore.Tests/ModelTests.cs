@@ -1,0 +1,83 @@
+using System;
+using System.CodeDom.Compiler;
+using System.IO;
+using System.Xml;
+using Microsoft.CSharp;
+using ZALDETIA.EDMLCore.Elements.Component.LineComponent;
+using ZALDETIA.EDMLCore.Elements.Model;
+using ZALDETIA.EDMLCore.Elements.Point;
+using ZALDETIA.EDMLCore.Elements.Property;
+using ZALDETIA.EDMLCore.Elements.Value;
+using Xunit;
+
+namespace ZALDETIA.EDMLCore.Tests
+{
+    public class ModelTests
+    {
+        // A sill: its width (36 by default) and a line from the origin as long as the width.
+        private static SimpleModel Sill()
+        {
+            SimpleModel model = new SimpleModel { ID = "Sill" };
+            model.Properties.Add(new StandardProperty("Width", "Double", "m_Width", new StaticValue("36", "Double")));
+            model.Components.Add(new StartPointEndPointLineComponent(
+                new TwoDimensionalPoint(new StaticValue("0", "Double"), new StaticValue("0", "Double")),
+                new TwoDimensionalPoint(new PropertyBindingValue(model.Properties[0], PropertyBindingValue.CurrentModel), new StaticValue("0", "Double"))));
+            return model;
+        }
+
+        [Fact]
+        public void AModelReadBackFromItsEDMLGeneratesTheSameScript()
+        {
+            XmlDocument document = new XmlDocument();
+            XmlElement edml = Sill().GenerateEDML(document, document);
+            document.AppendChild(edml);
+
+            AModel loaded = AModel.GetFromEDML(document.DocumentElement);
+            string script = loaded.GenerateStandaloneScript(new CSharpCodeProvider(), null);
+
+            Assert.Contains("public class Sill : AEDMLElement", script);
+            Assert.Contains("this.Width = 36D;", script);
+            Assert.Contains("new LineComponent(new PointD(0D, 0D), new PointD(System.Convert.ToDouble(this.Width), 0D))", script);
+            Assert.Contains("\"Width\"};", script);
+            Assert.Equal(Strip(Sill().GenerateStandaloneScript(new CSharpCodeProvider(), null)), Strip(script));
+        }
+
+        // Each component gets a new ID.
+        private static string Strip(string script)
+        {
+            return System.Text.RegularExpressions.Regex.Replace(script, "\"[0-9a-f-]{36}\"", "ID");
+        }
+
+        [Fact]
+        public void ScriptCompiledAtRunTimeGivesTheModelOfItsID()
+        {
+            string output = Path.Combine(Path.GetTempPath(), "edml" + Guid.NewGuid().ToString("N") + ".dll");
+            CompilerParameters parameters = new CompilerParameters { OutputAssembly = output };
+            parameters.ReferencedAssemblies.Add("System.dll");
+            parameters.ReferencedAssemblies.Add(typeof(SimpleModel).Assembly.Location);
+            string source = "namespace EDMLClasses { public class Sill : ZALDETIA.EDMLCore.Elements.Model.SimpleModel { public Sill() { ID = \"Sill\"; } } }";
+
+            CompilerResults results;
+            AEDMLElement model = CoreRoutines.CompileEDMLModel(source, "Sill", parameters, out results);
+
+            Assert.Empty(results.Errors);
+            Assert.Equal("Sill", ((SimpleModel)model).ID);
+            Assert.Equal(AEDMLElement.EDMLElementTypes.Model, model.EDMLElementType);
+
+            CompilerParameters broken = new CompilerParameters { OutputAssembly = output + ".2.dll" };
+            Assert.Null(CoreRoutines.CompileEDMLModel("namespace EDMLClasses { public class Sill : Missing { } }", "Sill", broken, out results));
+            Assert.NotEmpty(results.Errors);
+        }
+
+        [Fact]
+        public void InvalidValuesAndBindingsAreReported()
+        {
+            string message = "";
+            Assert.False(new StaticValue("wide", "Double").IsElementValid(ref message));
+            Assert.Contains("The value is not in correct numeric format.", message);
+            message = "";
+            Assert.False(new PropertyBindingValue().IsElementValid(ref message));
+            Assert.Contains("A property binding needs the property it is bound to.", message);
+        }
+    }
+}
