@@ -71,4 +71,7 @@ Public Enum Orientation
     Undefined
     Up
     Vertical
+    Angled45
+    Angled90
+    Angled135
 End Enum

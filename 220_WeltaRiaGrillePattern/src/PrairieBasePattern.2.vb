@@ -129,7 +129,7 @@ Partial Public MustInherit Class PrairieBasePattern
         JoineryInfo = GetJoineryTypeForPatternPrairie(SourceGlass)
 
         'create variables for easier reading
-        DivisionStartPoint = JoineryInfo.DivisionStartPoint
+        DivisionStartPoint = CType(JoineryInfo.DivisionStartPoint, DivisionStartPointEnum)
         GlassDivisionType = JoineryInfo.DivisionEndPoint
         Dim HorzGlassSectionContents As String 'Holds the current answer of the vertical bars
         Dim LightSpeedWidthOffset As Single = JoineryInfo.LightSpeedWidthOffset
@@ -154,7 +154,7 @@ Partial Public MustInherit Class PrairieBasePattern
         ' Comp segments come from daylight opening segments for both DO and OS-frame joinery
         ' and from glass segments otherwise; they follow the joinery's start point, not the
         ' Custom Specify override made below.
-        Select Case JoineryInfo.DivisionStartPoint
+        Select Case CType(JoineryInfo.DivisionStartPoint, DivisionStartPointEnum)
             Case DivisionStartPointEnum.Based_From_DaylightOpening
                 gsegs = SourceGlass.DOSegments
             Case DivisionStartPointEnum.Based_From_OS_Frame

@@ -106,6 +106,7 @@ namespace WeltaRia
         eVertical,
         lsoExistingMoulds,
         lsoHORIZONTAL,
-        lsoMULLION
+        lsoMULLION,
+        Cross
     }
 }

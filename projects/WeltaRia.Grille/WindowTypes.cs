@@ -1357,6 +1357,13 @@ namespace WeltaRia
         wtTriangle,
         wtUndefined,
         GothicSemicircle,
-        GothicOutsideCircle
+        GothicOutsideCircle,
+        HalfHexagon,
+        GeneralWideWings,
+        TriangleTrap,
+        Trapezoid_Half,
+        Trapezoid_Rectangle,
+        Triangle_Half,
+        HalfMoon
     }
 }
