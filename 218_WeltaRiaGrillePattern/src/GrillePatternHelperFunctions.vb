@@ -218,7 +218,7 @@ Public Class GrillePatternHelperFunctions
         ' Compares references, so two separate Glass objects with equal values give False.
         Return (Glass1 Is Glass2)
     End Function
-    Public Shared Function FindQuestionOnGlass(ByVal oQuestion As Question, ByVal alGlassToCheck As GlassList) As Glass
+    Public Shared Function FindQuestionOnGlass(ByVal oQuestion As Question, ByVal alGlassToCheck As List(Of Glass)) As Glass
         '/////////////////////////////////////////////////////////////////////////////////////
         '// This function will find the Glass Base on and return for a given question
         '// given question.

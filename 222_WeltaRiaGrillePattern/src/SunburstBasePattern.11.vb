@@ -69,7 +69,6 @@ Partial Public MustInherit Class SunburstBasePattern
                 .CenterX = MnrCenterLeft.X
                 .CenterY = MnrCenterLeft.Y
                 .Radius = MnrRadius + BarThickness / 2
-                .SegmentType = SegmentTypes.Circular
                 .StartAngle = Math.PI - MnrAngle
                 .EndAngle = MnrAngle - OutTheta
             End With
@@ -98,7 +97,6 @@ Partial Public MustInherit Class SunburstBasePattern
             .CenterX = MjrCenter.X
             .CenterY = MjrCenter.Y
             .Radius = MjrRadius + BarThickness / 2
-            .SegmentType = SegmentTypes.Circular
             ' EndAngle is a sweep relative to StartAngle, not an absolute angle: StartAngle
             ' MnrAngle with EndAngle PI - 2 * MnrAngle runs from MnrAngle to PI - MnrAngle. A
             ' negative sweep runs the arc the other way.
@@ -131,7 +129,6 @@ Partial Public MustInherit Class SunburstBasePattern
                 .CenterX = MnrCenterRight.X
                 .CenterY = MnrCenterRight.Y
                 .Radius = MnrRadius + BarThickness / 2
-                .SegmentType = SegmentTypes.Circular
                 ' The outer right minor arc starts at OutTheta, where the outer edge reaches
                 ' BarStartY, and ends at MnrAngle.
                 .StartAngle = 0 + OutTheta
@@ -151,7 +148,6 @@ Partial Public MustInherit Class SunburstBasePattern
                 .CenterX = MnrCenterRight.X
                 .CenterY = MnrCenterRight.Y
                 .Radius = MnrRadius - BarThickness / 2
-                .SegmentType = SegmentTypes.Circular
                 .StartAngle = MnrAngle
                 .EndAngle = -MnrAngle + InTheta
             End With
@@ -171,7 +167,6 @@ Partial Public MustInherit Class SunburstBasePattern
             .CenterX = MjrCenter.X
             .CenterY = MjrCenter.Y
             .Radius = MjrRadius - BarThickness / 2
-            .SegmentType = SegmentTypes.Circular
             If MnrCenterRight.X = 0 And MnrCenterRight.Y = 0 Then
                 .StartAngle = Math.PI - MnrAngle
                 .EndAngle = Convert.ToSingle(MnrAngle - (Math.PI - LeftX))
@@ -192,7 +187,6 @@ Partial Public MustInherit Class SunburstBasePattern
                 .CenterX = MnrCenterLeft.X
                 .CenterY = MnrCenterLeft.Y
                 .Radius = MnrRadius - BarThickness / 2
-                .SegmentType = SegmentTypes.Circular
                 .StartAngle = Math.PI - InTheta
                 .EndAngle = -MnrAngle + InTheta
             End With
@@ -775,7 +769,6 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterX = Grille2StartX
                         .CenterY = GrilleStartY
                         .Radius = RadiusYStartX + CurrentBarThickness / 2
-                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(Math.PI - AngleFromCenterYForRadiusXLine)
                         .EndAngle = CSng(AngleFromCenterYForRadiusXLine * 2)
                     End With
@@ -789,7 +782,6 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterX = RadiusEndX
                         .CenterY = RadiusEndY
                         .Radius = EllipseCenterY + CurrentBarThickness / 2
-                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(AngleFromCenterYForRadiusXLine)
                         .EndAngle = CSng(Math.PI - 2 * AngleFromCenterYForRadiusXLine)
                     End With
@@ -801,7 +793,6 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterX = GrilleStartX
                         .CenterY = GrilleStartY
                         .Radius = RadiusYStartX + CurrentBarThickness / 2
-                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(Math.PI * 2 - AngleFromCenterYForRadiusXLine)
                         .EndAngle = CSng(AngleFromCenterYForRadiusXLine * 2)
                     End With
@@ -817,7 +808,6 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterY = GrilleEndYtoCenter
 
                         .Radius = EllipseCenterY + CurrentBarThickness / 2
-                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(Math.PI + AngleFromCenterYForRadiusXLine)
                         .EndAngle = CSng(Math.PI - AngleFromCenterYForRadiusXLine * 2)
                     End With
@@ -833,7 +823,6 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterX = RadiusEndX
                         .CenterY = GrilleEndYtoCenter
                         .Radius = EllipseCenterY - CurrentBarThickness / 2
-                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(Math.PI * 2 - AngleFromCenterYForRadiusXLine)
                         .EndAngle = -CSng(Math.PI - AngleFromCenterYForRadiusXLine * 2)
                     End With
@@ -846,7 +835,6 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterX = GrilleStartX
                         .CenterY = GrilleStartY
                         .Radius = RadiusYStartX - CurrentBarThickness / 2
-                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(AngleFromCenterYForRadiusXLine)
                         .EndAngle = -CSng(AngleFromCenterYForRadiusXLine * 2)
                     End With
@@ -859,7 +847,6 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterX = RadiusEndX
                         .CenterY = RadiusEndY
                         .Radius = EllipseCenterY - CurrentBarThickness / 2
-                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(Math.PI - AngleFromCenterYForRadiusXLine)
                         .EndAngle = -CSng(Math.PI - AngleFromCenterYForRadiusXLine * 2)
                     End With
@@ -872,7 +859,6 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterX = Grille2StartX
                         .CenterY = GrilleStartY
                         .Radius = RadiusYStartX - CurrentBarThickness / 2
-                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(Math.PI + AngleFromCenterYForRadiusXLine)
                         .EndAngle = -CSng(AngleFromCenterYForRadiusXLine * 2)
                     End With

@@ -1806,7 +1806,7 @@ Partial Public MustInherit Class SunburstBasePattern
                                     Else
                                         ' Exactly one flag set: the builder gets bTotal and
                                         ' the springline bar.
-                                        aGrilleBar = GetGrilleBarRoutines.GetRadiusGrilleBar(CenterX + window.StartX, CenterY + window.StartY, BarRadius, MiddleAng, applylayoutProperties.BarThickness, bTotal, applylayoutProperties.SprLineBar, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, aJoinery)
+                                        aGrilleBar = GetGrilleBarRoutines.GetRadiusGrilleBar(CenterX + window.StartX, CenterY + window.StartY, BarRadius, CSng(MiddleAng), applylayoutProperties.BarThickness, bTotal, applylayoutProperties.SprLineBar, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, aJoinery)
                                     End If
                                     If Not foundImposs Then
                                         radSegCount = 0
@@ -1927,7 +1927,7 @@ Partial Public MustInherit Class SunburstBasePattern
                             applylayoutProperties.oGBList.Add(GetGrilleBarRoutines.GetRadiusGrilleBar(aGrilleBar.CenterX, aGrilleBar.CenterY, aGrilleBar.Radius, MiddleAng, applylayoutProperties.BarThickness, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, aJoinery))
                             applylayoutProperties.RadiusBarList.Add(applylayoutProperties.oGBList((applylayoutProperties.oGBList.Count - 1)))
                         ElseIf Not IsNothing(applylayoutProperties.SprLineBar) Then
-                            applylayoutProperties.oGBList.Add(GetGrilleBarRoutines.GetRadiusGrilleBar(aGrilleBar.CenterX, aGrilleBar.CenterY, aGrilleBar.Radius, MiddleAng, applylayoutProperties.BarThickness, aGrilleBar.StartTouch, applylayoutProperties.SprLineBar, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, aJoinery))
+                            applylayoutProperties.oGBList.Add(GetGrilleBarRoutines.GetRadiusGrilleBar(aGrilleBar.CenterX, aGrilleBar.CenterY, aGrilleBar.Radius, CSng(MiddleAng), applylayoutProperties.BarThickness, aGrilleBar.StartTouch, applylayoutProperties.SprLineBar, oGlass, applylayoutProperties.oSurroundGlass, applylayoutProperties.oSpacerGlass, aJoinery))
                             applylayoutProperties.RadiusBarList.Add(applylayoutProperties.oGBList((applylayoutProperties.oGBList.Count - 1)))
                         End If
 

@@ -64,6 +64,8 @@ namespace WeltaRia
         knOutsideFacing,
         knRightFacing,
         wpLeft,
-        wpRight
+        wpRight,
+        LEFTHAND,
+        RIGHTHAND
     }
 }

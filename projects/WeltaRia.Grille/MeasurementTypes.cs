@@ -84,6 +84,12 @@ namespace WeltaRia
         wpGrilleArcRadiusY,
         wpGrilleFightingHeight,
         wpGrilleRadiallyPivotedOutsideHeight,
-        wpRadius
+        wpRadius,
+        DLO,
+        Leg_Height,
+        RADIUSBARPLACEMENTOFFSET,
+        RPO,
+        dimSunburstHelpRectangleY,
+        dimSunburstOffsetHeight
     }
 }

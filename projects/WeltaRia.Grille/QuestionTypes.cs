@@ -145,6 +145,9 @@ namespace WeltaRia
         Alpha,
         IntegerDropDown,
         PullDown,
-        SimpleString
+        SimpleString,
+        MULTIPLECHOICERADIO,
+        Vert_Division_With_Text,
+        Vert_Division_YN
     }
 }

@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System.Drawing;
 
 namespace ZALDETIA.Controls.RenderControl.Primes
@@ -13,6 +14,17 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         public static IntersectPoint DoTheyIntersect(DrawArc Arc, DrawLine Line, ref PointF IntersectPt1, ref PointF IntersectPt2, ref float IntersectAngle, float Tolerance)
         {
             return DoTheyIntersect(Line, Arc, ref IntersectPt1, ref IntersectPt2, ref IntersectAngle, Tolerance);
+        }
+
+        /// <summary>Where two arcs cross (the sunburst's minor and major radii): the first crossing goes to IntersectPt1, a second to IntersectPt2.</summary>
+        public static IntersectPoint DoTheyIntersect(DrawArc ArcA, DrawArc ArcB, ref PointF IntersectPt1, ref PointF IntersectPt2, float Tolerance)
+        {
+            List<PointF> points = Crossings(ArcA, ArcB, Tolerance);
+            if (points.Count > 0)
+                IntersectPt1 = points[0];
+            if (points.Count > 1)
+                IntersectPt2 = points[1];
+            return points.Count > 1 ? IntersectPoint.OnBoth : points.Count == 1 ? IntersectPoint.OnOne : IntersectPoint.None;
         }
 
         /// <summary>Whether Limits holds the point: on its edges too when Inclusive.</summary>
