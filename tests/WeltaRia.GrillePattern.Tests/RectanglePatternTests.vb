@@ -141,13 +141,18 @@ Public Class RectanglePatternTests
 
     ''' <summary>A one-pane window of the given daylight opening, with pattern n loaded through the class factory.</summary>
     Friend Shared Function LoadPattern(id As String, width As Single, height As Single) As AGrillePattern
-        Dim window As New Window
-        window.glass = New GlassList
         Dim pane As New Glass With {.DOWidth = width, .DOHeight = height, .Width = width, .Height = height, .GlassShape = WindowTypes.Rectangle}
         pane.DOSegments.AddLineSegment(0, 0, width, 0)
         pane.DOSegments.AddLineSegment(width, 0, width, height)
         pane.DOSegments.AddLineSegment(width, height, 0, height)
         pane.DOSegments.AddLineSegment(0, height, 0, 0)
+        Return LoadPattern(id, pane)
+    End Function
+
+    ''' <summary>A window of the one pane, with pattern n loaded through the class factory (and the pattern's other questions, "name=answer|other answers").</summary>
+    Friend Shared Function LoadPattern(id As String, pane As Glass, ParamArray otherQuestions() As String) As AGrillePattern
+        Dim window As New Window With {.Width = pane.Width, .Height = pane.Height, .Dimensions = New DimensionList}
+        window.glass = New GlassList
         window.glass.Add(pane)
         Dim engine As New clsGrilleEngine
         engine.Steps.Add(New [Step](window, pane))
@@ -160,6 +165,7 @@ Public Class RectanglePatternTests
         pattern.LibraryObject = New TestLibrary With {.DataAccess = New TestDataAccess}
         pattern.DataAccess = pattern.LibraryObject.DataAccess
         window.DataAccess = pattern.DataAccess
+        window.LibraryObject = pattern.LibraryObject
         pattern.Grilleapp = app
         window.Grilleapp = app
         window.Grillepattern = pattern
@@ -178,11 +184,14 @@ Public Class RectanglePatternTests
             pattern.Questions.Add(NewQuestion(name, QuestionTypes.Numeric))
         Next
         pattern.Questions.Add(NewQuestion("Standard", QuestionTypes.YesNo, "No", "Yes"))
-        pattern.Questions.Add(NewQuestion("Custom Specify Type", QuestionTypes.PickList, "Daylight Opening"))
+        pattern.Questions.Add(NewQuestion("Custom Specify Type", QuestionTypes.PickList, "Daylight Opening", "Outside to Outside", "Hub(s) Width"))
         pattern.Questions.Add(NewQuestion("Custom Specify Direction", QuestionTypes.PickList, "Left to Right, Bottom to Top"))
         For i = 1 To 5
             pattern.Questions.Add(NewQuestion("Vertical Specify " & i, QuestionTypes.Numeric))
             pattern.Questions.Add(NewQuestion("Horizontal Specify " & i, QuestionTypes.Numeric))
+        Next
+        For Each other In otherQuestions
+            pattern.Questions.Add(NewQuestion(other.Split("="c)(0), QuestionTypes.PickList, other.Split("="c)(1).Split("|"c)))
         Next
         pattern.Initialize()
         ' The wizard answers each pane's counts with the answers the pattern picked for them.

@@ -1,0 +1,42 @@
+Option Strict Off
+
+Imports System.Drawing
+Imports WeltaRia
+Imports Xunit
+
+Public Class SunburstPatternTests
+
+    ''' <summary>A half round pane of the given radius (its center on the sill), with sunburst pattern n loaded through the class factory.</summary>
+    Private Shared Function LoadSunburst(id As String, radius As Single, spokes As Integer) As AGrillePattern
+        Dim pane As New Glass With {.DOWidth = radius * 2, .DOHeight = radius, .Width = radius * 2, .Height = radius, .GlassShape = WindowTypes.Half_Circle}
+        pane.DOSegments.AddLineSegment(radius * 2, radius, 0, radius)
+        pane.DOSegments.Add(New RadiusSegment(radius, radius, radius, CSng(Math.PI), CSng(Math.PI)))
+        Return RectanglePatternTests.LoadPattern(id, pane, "Number of Spokes=" & spokes, "Number Of Radius Bars=0", "Lower Rectangle Pattern=No|Yes",
+                                                 "Spoke Configuration=Spokes", "Hub Type=None|Open Hub|Closed Hub", "Standard Hub Type=None", "Radius Bar Type=None",
+                                                 "Scallop Configuration=None", "Springline Type=None", "Horizontal Bars=None", "Internal Spacers=No|Yes",
+                                                 "Standard Number of Spokes=" & spokes, "Standard Number of Radius Bars=0", "Rectangle Shape Type=None",
+                                                 "Additional Rectangle Options=None", "Lower Rectangle Specify Type=None", "Grille Config String= ",
+                                                 "Number of Spider Lites=0", "Distance To Scallop=0", "Solid Hub Radius=0")
+    End Function
+
+    <Fact>
+    Public Sub LaysItsSpokesOutAtEqualAnglesFromTheCenterToTheArc()
+        For Each size In {New With {.Radius = 20.0F, .Spokes = 3}, New With {.Radius = 36.0F, .Spokes = 5}}
+            Dim pattern = LoadSunburst("1311", size.Radius, size.Spokes)
+            pattern.ApplyLayout()
+
+            Assert.Equal("WeltaRia.GrillePattern.GP1311", pattern.GetType().FullName)
+            Assert.Equal(size.Spokes, pattern.GrilleBars.Count)
+            ' Each spoke runs from the center of the sill to the arc, the spokes dividing the half turn equally.
+            Dim angles As New List(Of Double)
+            For Each spoke In pattern.GrilleBars
+                Dim ends = {New PointF(spoke.DrawStartX, spoke.DrawStartY), New PointF(spoke.DrawEndX, spoke.DrawEndY)}
+                Dim outer = ends.OrderBy(Function(p) Math.Abs(p.Y - size.Radius) + Math.Abs(p.X - size.Radius)).Last()
+                Assert.Equal(size.Radius, CSng(Math.Sqrt((outer.X - size.Radius) ^ 2 + (outer.Y - size.Radius) ^ 2)), 2)
+                angles.Add(Math.Round(Math.Atan2(size.Radius - outer.Y, outer.X - size.Radius) * 180 / Math.PI, 2))
+            Next
+            Assert.Equal(Enumerable.Range(1, size.Spokes).Select(Function(i) Math.Round(180.0 * i / (size.Spokes + 1), 2)), angles.OrderBy(Function(a) a))
+        Next
+    End Sub
+
+End Class
