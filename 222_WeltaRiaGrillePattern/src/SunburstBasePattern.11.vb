@@ -69,6 +69,7 @@ Partial Public MustInherit Class SunburstBasePattern
                 .CenterX = MnrCenterLeft.X
                 .CenterY = MnrCenterLeft.Y
                 .Radius = MnrRadius + BarThickness / 2
+                .SegmentType = SegmentTypes.Circular
                 .StartAngle = Math.PI - MnrAngle
                 .EndAngle = MnrAngle - OutTheta
             End With
@@ -97,6 +98,7 @@ Partial Public MustInherit Class SunburstBasePattern
             .CenterX = MjrCenter.X
             .CenterY = MjrCenter.Y
             .Radius = MjrRadius + BarThickness / 2
+            .SegmentType = SegmentTypes.Circular
             ' EndAngle is a sweep relative to StartAngle, not an absolute angle: StartAngle
             ' MnrAngle with EndAngle PI - 2 * MnrAngle runs from MnrAngle to PI - MnrAngle. A
             ' negative sweep runs the arc the other way.
@@ -129,6 +131,7 @@ Partial Public MustInherit Class SunburstBasePattern
                 .CenterX = MnrCenterRight.X
                 .CenterY = MnrCenterRight.Y
                 .Radius = MnrRadius + BarThickness / 2
+                .SegmentType = SegmentTypes.Circular
                 ' The outer right minor arc starts at OutTheta, where the outer edge reaches
                 ' BarStartY, and ends at MnrAngle.
                 .StartAngle = 0 + OutTheta
@@ -148,6 +151,7 @@ Partial Public MustInherit Class SunburstBasePattern
                 .CenterX = MnrCenterRight.X
                 .CenterY = MnrCenterRight.Y
                 .Radius = MnrRadius - BarThickness / 2
+                .SegmentType = SegmentTypes.Circular
                 .StartAngle = MnrAngle
                 .EndAngle = -MnrAngle + InTheta
             End With
@@ -167,6 +171,7 @@ Partial Public MustInherit Class SunburstBasePattern
             .CenterX = MjrCenter.X
             .CenterY = MjrCenter.Y
             .Radius = MjrRadius - BarThickness / 2
+            .SegmentType = SegmentTypes.Circular
             If MnrCenterRight.X = 0 And MnrCenterRight.Y = 0 Then
                 .StartAngle = Math.PI - MnrAngle
                 .EndAngle = Convert.ToSingle(MnrAngle - (Math.PI - LeftX))
@@ -187,6 +192,7 @@ Partial Public MustInherit Class SunburstBasePattern
                 .CenterX = MnrCenterLeft.X
                 .CenterY = MnrCenterLeft.Y
                 .Radius = MnrRadius - BarThickness / 2
+                .SegmentType = SegmentTypes.Circular
                 .StartAngle = Math.PI - InTheta
                 .EndAngle = -MnrAngle + InTheta
             End With
@@ -769,6 +775,7 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterX = Grille2StartX
                         .CenterY = GrilleStartY
                         .Radius = RadiusYStartX + CurrentBarThickness / 2
+                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(Math.PI - AngleFromCenterYForRadiusXLine)
                         .EndAngle = CSng(AngleFromCenterYForRadiusXLine * 2)
                     End With
@@ -782,6 +789,7 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterX = RadiusEndX
                         .CenterY = RadiusEndY
                         .Radius = EllipseCenterY + CurrentBarThickness / 2
+                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(AngleFromCenterYForRadiusXLine)
                         .EndAngle = CSng(Math.PI - 2 * AngleFromCenterYForRadiusXLine)
                     End With
@@ -793,6 +801,7 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterX = GrilleStartX
                         .CenterY = GrilleStartY
                         .Radius = RadiusYStartX + CurrentBarThickness / 2
+                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(Math.PI * 2 - AngleFromCenterYForRadiusXLine)
                         .EndAngle = CSng(AngleFromCenterYForRadiusXLine * 2)
                     End With
@@ -808,6 +817,7 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterY = GrilleEndYtoCenter
 
                         .Radius = EllipseCenterY + CurrentBarThickness / 2
+                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(Math.PI + AngleFromCenterYForRadiusXLine)
                         .EndAngle = CSng(Math.PI - AngleFromCenterYForRadiusXLine * 2)
                     End With
@@ -823,6 +833,7 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterX = RadiusEndX
                         .CenterY = GrilleEndYtoCenter
                         .Radius = EllipseCenterY - CurrentBarThickness / 2
+                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(Math.PI * 2 - AngleFromCenterYForRadiusXLine)
                         .EndAngle = -CSng(Math.PI - AngleFromCenterYForRadiusXLine * 2)
                     End With
@@ -835,6 +846,7 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterX = GrilleStartX
                         .CenterY = GrilleStartY
                         .Radius = RadiusYStartX - CurrentBarThickness / 2
+                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(AngleFromCenterYForRadiusXLine)
                         .EndAngle = -CSng(AngleFromCenterYForRadiusXLine * 2)
                     End With
@@ -847,6 +859,7 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterX = RadiusEndX
                         .CenterY = RadiusEndY
                         .Radius = EllipseCenterY - CurrentBarThickness / 2
+                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(Math.PI - AngleFromCenterYForRadiusXLine)
                         .EndAngle = -CSng(Math.PI - AngleFromCenterYForRadiusXLine * 2)
                     End With
@@ -859,6 +872,7 @@ Partial Public MustInherit Class SunburstBasePattern
                         .CenterX = Grille2StartX
                         .CenterY = GrilleStartY
                         .Radius = RadiusYStartX - CurrentBarThickness / 2
+                        .SegmentType = SegmentTypes.Circular
                         .StartAngle = CSng(Math.PI + AngleFromCenterYForRadiusXLine)
                         .EndAngle = -CSng(AngleFromCenterYForRadiusXLine * 2)
                     End With

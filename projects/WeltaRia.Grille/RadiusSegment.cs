@@ -26,10 +26,7 @@ namespace WeltaRia
         }
 
         // The arc runs from StartAngle (radians) through the sweep EndAngle around its center; a negative sweep runs clockwise.
-        public SegmentTypes SegmentType
-        {
-            get { return SegmentTypes.Radius; }
-        }
+        public SegmentTypes SegmentType { get; set; } = SegmentTypes.Radius;
 
         public Point GetStartPoint()
         {

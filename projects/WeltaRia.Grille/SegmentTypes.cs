@@ -25,13 +25,13 @@ namespace WeltaRia
         Segment_Radius = Radius,
         stRadius = Radius,
         ArcSegmentType = Radius,
-        Circular,
         Frame,
         SegmentRadius = Radius,
         eRake,
         knArcSegment = Radius,
         knLineSegment = Line,
         lsoArcSegment = Radius,
-        wpSegRadius = Radius
+        wpSegRadius = Radius,
+        Circular = Radius
     }
 }
