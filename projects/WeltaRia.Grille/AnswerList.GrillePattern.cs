@@ -2,6 +2,13 @@ namespace WeltaRia
 {
     public partial class AnswerList
     {
+        /// <summary>The answer at that place (the float form below would otherwise take an int from C#).</summary>
+        public new Answer this[int index]
+        {
+            get { return base[index]; }
+            set { base[index] = value; }
+        }
+
         /// <summary>A yes/no question's answer "True" or "False".</summary>
         public Answer this[bool BackendName]
         {
