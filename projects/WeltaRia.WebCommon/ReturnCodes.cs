@@ -33,6 +33,12 @@ namespace WeltaRia.WebCommon
         ConcurrencyViolation,
         ItemNotFound,
         Success_QueryFound,
+        Unknown,
+        Exception,
+        InvalidSession,
+        QuoteNotFound,
+        QuoteAlreadyLocked,
+        ServerCouldNotProccessRequest,
         KeyExchangeSuccess = Success,
         SUCCESSFUL = Success,
     }
