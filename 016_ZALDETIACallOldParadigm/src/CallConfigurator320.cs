@@ -484,8 +484,9 @@ namespace ZALDETIA.CallOldParadigm
         }
 
         private void SetupConfigurator(IConfigurator IConfig, ConfiguratorStruct versioninfo, Guid gClientID, bool SpecialOrder, bool KeepPrices, bool KeepCustomerPrices, bool PassPreferences, string PKOverridePath, DateTime LastModified, int iBrandID, 
-            bool IsDealerQuoteLine, bool InAppDomain, int? PKVendorID, clsLineItemMaster lineItemMaster, bool runNomenclaturePKTest = false, bool loadImageOverlayRepository = false)
+            bool IsDealerQuoteLine, bool InAppDomain, int? PKVendorID, clsLineItemMaster lineItemMaster, bool runNomenclaturePKTest = false, bool loadImageOverlayRepository = false, bool allowAddPartsInXml = false)
         {
+            IConfig.AllowAddPartsInXml = allowAddPartsInXml;
             // PKOverridePath is not passed on to the full overload.
             this.SetupConfigurator(IConfig, versioninfo, gClientID, SpecialOrder, KeepPrices, KeepCustomerPrices, PassPreferences, LastModified, iBrandID, IsDealerQuoteLine, InAppDomain, PKVendorID, lineItemMaster, runNomenclaturePKTest, loadImageOverlayRepository, null, null, null, null);
         }

@@ -26,7 +26,7 @@ namespace TormeVex
         public string IntegrationID2 { get; set; }
 
         /// <summary>The client groupings the client belongs to.</summary>
-        public System.Collections.Generic.List<ClientGrouping> Groupings { get; set; }
+        public ClientGroupingList Groupings { get; set; }
 
         /// <summary>The client's parent clients.</summary>
         public NameGUIDList ParentClientIDs { get; set; } = new NameGUIDList();

@@ -39,5 +39,15 @@ namespace ZALDETIA.CallOldParadigm
             SetupConfigurator(IConfig, versioninfo, ClientID, SpecialOrder, KeepPrices, KeepCustomerPrices, PassPreferences,
                 UnitConfigLastModified, BrandID, isDealerQuote, false, null, LIMParams, false);
         }
+
+        /// <summary>The no-domain setup of 016's new-line calls that name allowAddPartsInXml (CallConfigurator.2.cs).</summary>
+        private void SetupConfigurator(IConfiguratorNoDomain IConfig, ConfiguratorStruct versioninfo, Guid gClientID, bool SpecialOrder, bool KeepPrices,
+            bool KeepCustomerPrices, bool PassPreferences, DateTime LastModified, int iBrandID, bool IsDealerQuoteLine, bool forCaching, int? PKVendorID,
+            clsLineItemMaster lineItemMaster, bool allowAddPartsInXml, bool runNomenclaturePKTest = false, bool loadImageOverlayRepository = false)
+        {
+            IConfig.AllowAddPartsInXml = allowAddPartsInXml;
+            SetupConfigurator(IConfig, versioninfo, gClientID, SpecialOrder, KeepPrices, KeepCustomerPrices, PassPreferences, LastModified, iBrandID,
+                IsDealerQuoteLine, forCaching, PKVendorID, lineItemMaster, runNomenclaturePKTest, loadImageOverlayRepository);
+        }
     }
 }

@@ -27,6 +27,7 @@ namespace WeltaRia
         void AddBrandPKVersion(int brandID, int version);
         bool AllowChangeBrandOnEdit { get; set; }
         bool AllowMultiSelect { get; set; }
+        bool AllowAddPartsInXml { set; }
         bool AllowPerformanceDataToBeWritten { get; set; }
         String AppConfig { set; }
         string AppIconImage { set; }
@@ -149,6 +150,7 @@ namespace WeltaRia
         string[] GetBomItemNames(ConfiguratorBomItemTypes itemType);
         bool AllowChangeBrandOnEdit { get; set; }
         bool AllowMultiSelect { get; set; }
+        bool AllowAddPartsInXml { set; }
         bool AllowPerformanceDataToBeWritten { get; set; }
         ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration AppConfigNoDomain { set; }
         Icon AppIcon { set; }

@@ -4,7 +4,7 @@ using TormeVex.Quotation;
 namespace ZALDETIA.IDataAccess
 {
     /// <summary>The quote repository the client works against: the local store or the server database.</summary>
-    public interface IDataAccess
+    public partial interface IDataAccess
     {
         bool LoadQuote(ref clsQuotation oQD);
 

@@ -23,7 +23,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         public bool UseUnitConfigHashing { get; set; } = true;
 
         /// <summary>The server's EnableCatalogVersionFilteringRules setting, read once and kept in GlobalSettings.</summary>
-        private bool CatalogVersionFilteringRulesEnabled
+        public override bool CatalogVersionFilteringRulesEnabled
         {
             get
             {

@@ -58,7 +58,7 @@ namespace ResourceScheduling.Tests
     }
 
     /// <summary>The quote store, holding quotes by number.</summary>
-    internal class FakeQuotes : ZALDETIA.IDataAccess.IDataAccess
+    internal partial class FakeQuotes : ZALDETIA.IDataAccess.IDataAccess
     {
         public readonly Dictionary<string, clsQuotation> Quotes = new Dictionary<string, clsQuotation>();
 

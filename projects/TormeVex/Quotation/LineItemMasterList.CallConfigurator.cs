@@ -13,6 +13,12 @@ namespace TormeVex.Quotation
             return root.ToString(SaveOptions.DisableFormatting);
         }
 
+        /// <summary>The same serialization: every caller (016, 172) asks for the full one, which LoadSerialization reads back.</summary>
+        public string GetSerialization(bool IncludeLineItems)
+        {
+            return GetSerialization();
+        }
+
         /// <summary>Replaces the list with the masters GetSerialization wrote.</summary>
         public void LoadSerialization(string serialization)
         {

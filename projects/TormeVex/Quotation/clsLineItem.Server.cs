@@ -62,7 +62,7 @@ namespace TormeVex.Quotation
             return m_oImage;
         }
 
-        public double CalculatePrice { get; set; }
+        public bool CalculatePrice { get; set; }
         public string Limitations { get; set; }
         public bool LockOutServiceFlag { get; set; }
         public bool MaximumQtyEnabled { get; set; }

@@ -1,0 +1,47 @@
+using System;
+using System.Data.Common;
+using System.IO;
+using TormeVex;
+using TormeVex.Brands;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.LocalDataAccess;
+
+namespace ZALDETIA.CallOldParadigm.Tests
+{
+    public class CallConfiguratorTests
+    {
+        [Fact]
+        public void ConfiguratorWhoseAssemblyIsNotInstalledFailsWithTheLoadMessage()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            try
+            {
+                clsDataAccess localData = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
+                Guid configuratorID = Guid.NewGuid();
+                using (DbConnection connection = localData.GetDBConnection())
+                using (DbCommand command = connection.CreateCommand())
+                {
+                    command.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
+                        "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
+                        "INSERT INTO Configurators VALUES ('" + configuratorID + "', 1, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
+                        "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 100, 2, 'PK100'), ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 2, 'PK101');";
+                    command.ExecuteNonQuery();
+                }
+                ConfiguratorStruct newest = localData.GetNewestVersion(configuratorID);
+                Assert.Equal(101, newest.PKVersion);
+
+                CallConfigurator callConfigurator = new CallConfigurator(newest, null, localData, null, Guid.Empty, null, null);
+                ApplicationException error = Assert.Throws<ApplicationException>(() => callConfigurator.CreateCustomUseConfiguratorNoDomain(Guid.Empty, 5, null, null));
+                Assert.Contains("WeltaRia.Client", error.Message);
+                Assert.Contains("WeltaRia.WindowAndDoorConfigurator", error.Message);
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+            }
+        }
+    }
+}
