@@ -125,9 +125,6 @@ Public Class RectanglePatternTests
         Public Function GetGrillePatternClass(ByVal GPI As Integer, ByVal monikeranddll As String) As Object Implements WeltaRia.Data.IDataAccess.GetGrillePatternClass
             Return Nothing
         End Function
-        Public ReadOnly Property BackendMeasurementType As TormeVex.ManufacturerMeasurementTypes Implements WeltaRia.Data.IDataAccess.BackendMeasurementType
-        Public ReadOnly Property UserMeasurementType As TormeVex.ManufacturerMeasurementTypes Implements WeltaRia.Data.IDataAccess.UserMeasurementType
-        Public ReadOnly Property ConfiguratorImagesRelativePath As String Implements WeltaRia.Data.IDataAccess.ConfiguratorImagesRelativePath
     End Class
 
     Private Shared Function NewFactory() As TelvoTia
