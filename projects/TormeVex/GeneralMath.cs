@@ -193,23 +193,6 @@ namespace TormeVex
         }
 
         /// <summary>
-        /// A backend value as the user sees it: converted between inches and millimetres when convert
-        /// is set, the two unit systems differ and the value is a length (uomConversion); then shown
-        /// as a fraction to the tolerance in imperial units, or as a number rounded to it in metric.
-        /// </summary>
-        public static string DoFrontEndConversion(bool convert, ManufacturerMeasurementTypes backendType, ManufacturerMeasurementTypes displayType, bool uomConversion, float tolerance, float value)
-        {
-            bool backendMetric = backendType == ManufacturerMeasurementTypes.Metric;
-            bool displayMetric = displayType == ManufacturerMeasurementTypes.Metric;
-            double shown = value;
-            if (convert && uomConversion && backendMetric != displayMetric)
-                shown = displayMetric ? value * 25.4 : value / 25.4;
-            if (displayMetric)
-                return Round(shown, tolerance).ToString(CultureInfo.InvariantCulture);
-            return ConvertDecimalToFraction(shown, tolerance);
-        }
-
-        /// <summary>
         /// "(###)###-####" from the first ten characters of a number that includes its area code;
         /// a shorter number is kept as it is and null gives "".
         /// </summary>

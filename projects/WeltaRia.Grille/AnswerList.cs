@@ -42,9 +42,9 @@ namespace WeltaRia
             return FindAll(a => a.Visible);
         }
 
-        public int VisibleAnswerCount
+        public int VisibleAnswerCount()
         {
-            get { return FindAll(a => a.Visible).Count; }
+            return FindAll(a => a.Visible).Count;
         }
     }
 }

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 
 namespace WeltaRia
 {
-    public class DimensionList : List<Dimension>
+    public partial class DimensionList : List<Dimension>
     {
         /// <summary>The dimension with this back-end name, or null.</summary>
         public Dimension this[string BackendName]

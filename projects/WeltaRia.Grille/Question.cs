@@ -141,7 +141,7 @@ namespace WeltaRia
 
         public int VisibleAnswerCount
         {
-            get { return Answers.VisibleAnswerCount; }
+            get { return Answers.VisibleAnswerCount(); }
         }
 
         /// <summary>Selects the answer of that backend name; false, and the answer unchanged, when there is none.</summary>
