@@ -62,9 +62,6 @@ Public Class RectanglePatternTests
         Public ReadOnly Property PKVersion As Integer Implements WeltaRia.Data.IDataAccess.PKVersion
         Public ReadOnly Property PKPath As String = "" Implements WeltaRia.Data.IDataAccess.PKPath
         Public ReadOnly Property ConfiguratorPath As String = "" Implements WeltaRia.Data.IDataAccess.ConfiguratorPath
-        Public ReadOnly Property ConfiguratorImagesRelativePath As String = "" Implements WeltaRia.Data.IDataAccess.ConfiguratorImagesRelativePath
-        Public ReadOnly Property BackendMeasurementType As TormeVex.ManufacturerMeasurementTypes Implements WeltaRia.Data.IDataAccess.BackendMeasurementType
-        Public ReadOnly Property UserMeasurementType As TormeVex.ManufacturerMeasurementTypes Implements WeltaRia.Data.IDataAccess.UserMeasurementType
         Public ReadOnly Property DataAccessSQLConnectionType As WeltaRia.Data.SQLConnectionType Implements WeltaRia.Data.IDataAccess.DataAccessSQLConnectionType
 
         Public Function LookupPricingAttr(ByVal PriceCode As String, ByVal PriceGroup As String, ByVal Attr1 As String, ByVal Attr2 As String) As Single Implements WeltaRia.Data.IDataAccess.LookupPricingAttr
