@@ -125,9 +125,6 @@ Public Class RectanglePatternTests
         Public Function GetGrillePatternClass(ByVal GPI As Integer, ByVal monikeranddll As String) As Object Implements WeltaRia.Data.IDataAccess.GetGrillePatternClass
             Return Nothing
         End Function
-        Public ReadOnly Property BackendMeasurementType As TormeVex.ManufacturerMeasurementTypes Implements WeltaRia.Data.IDataAccess.BackendMeasurementType
-        Public ReadOnly Property UserMeasurementType As TormeVex.ManufacturerMeasurementTypes Implements WeltaRia.Data.IDataAccess.UserMeasurementType
-        Public ReadOnly Property ConfiguratorImagesRelativePath As String Implements WeltaRia.Data.IDataAccess.ConfiguratorImagesRelativePath
     End Class
 
     Private Shared Function NewFactory() As TelvoTia
@@ -147,13 +144,14 @@ Public Class RectanglePatternTests
     End Function
 
     ''' <summary>A one-pane window of the given daylight opening, with pattern n loaded through the class factory.</summary>
-    Friend Shared Function LoadPattern(id As String, width As Single, height As Single) As AGrillePattern
+    Friend Shared Function LoadPattern(id As String, width As Single, height As Single, ParamArray otherQuestions() As String) As AGrillePattern
         Dim pane As New Glass With {.DOWidth = width, .DOHeight = height, .Width = width, .Height = height, .GlassShape = WindowTypes.Rectangle}
-        pane.DOSegments.AddLineSegment(0, 0, width, 0)
-        pane.DOSegments.AddLineSegment(width, 0, width, height)
-        pane.DOSegments.AddLineSegment(width, height, 0, height)
-        pane.DOSegments.AddLineSegment(0, height, 0, 0)
-        Return LoadPattern(id, pane)
+        ' The opening's sides as the glass parametric (027) lays them: left side, head, right side, sill.
+        pane.DOSegments.AddLineSegment(0, 0, 0, height)
+        pane.DOSegments.AddLineSegment(0, height, width, height)
+        pane.DOSegments.AddLineSegment(width, height, width, 0)
+        pane.DOSegments.AddLineSegment(width, 0, 0, 0)
+        Return LoadPattern(id, pane, otherQuestions)
     End Function
 
     ''' <summary>A window of the one pane, with pattern n loaded through the class factory (and the pattern's other questions, "name=answer|other answers").</summary>
@@ -177,7 +175,7 @@ Public Class RectanglePatternTests
         window.Grilleapp = app
         window.Grillepattern = pattern
         pattern.glass = window.glass
-        pattern.Questions.Add(NewQuestion("Grille Division Type", QuestionTypes.PickList, "Custom", "Typical", "Custom Specify", "None"))
+        pattern.Questions.Add(NewQuestion("Grille Division Type", QuestionTypes.PickList, "Custom", "Typical", "Custom Specify", "None", "Typical Perimeter"))
         pattern.Questions.Add(NewQuestion("Number Wide", QuestionTypes.PickList, "0", "1", "2", "3"))
         pattern.Questions.Add(NewQuestion("Number High", QuestionTypes.PickList, "0", "1", "2", "3"))
         For Each name In {"Bring Vertical Bars Through", "Bring Horizontal Bars Through"}
@@ -191,7 +189,7 @@ Public Class RectanglePatternTests
             pattern.Questions.Add(NewQuestion(name, QuestionTypes.Numeric))
         Next
         pattern.Questions.Add(NewQuestion("Standard", QuestionTypes.YesNo, "No", "Yes"))
-        pattern.Questions.Add(NewQuestion("Custom Specify Type", QuestionTypes.PickList, "Daylight Opening", "Outside to Outside", "Hub(s) Width"))
+        pattern.Questions.Add(NewQuestion("Custom Specify Type", QuestionTypes.PickList, "Daylight Opening", "Outside to Outside", "Hub(s) Width", "CL Coordinates from Glass", "CL Coordinates from OS Unit"))
         pattern.Questions.Add(NewQuestion("Custom Specify Direction", QuestionTypes.PickList, "Left to Right, Bottom to Top"))
         For i = 1 To 5
             pattern.Questions.Add(NewQuestion("Vertical Specify " & i, QuestionTypes.Numeric))

@@ -1,0 +1,43 @@
+Option Strict Off
+
+Imports WeltaRia
+Imports Xunit
+
+Public Class PrairiePatternTests
+
+    Private Shared Function LoadPrairie(horizontalBars As String, verticalBars As String) As AGrillePattern
+        Return RectanglePatternTests.LoadPattern("1302", 24, 36, "Horizontal Bars=" & horizontalBars & "|Top & Bottom|Top Only|Bottom Only|Centered|None",
+                                                 "Vertical Bars=" & verticalBars & "|Left & Right|Left Only|Right Only|Centered|None",
+                                                 "Horizontal Bar Daylight Opening=4", "Vertical Bar Daylight Opening=4", "Ladder Count=1", "Number of Spokes=0",
+                                                 "Support Bars=None", "Full Horizontal Bar=No", "Full Vertical Bar=No", "Frank Lite Size=0", "Octagon Pattern Type=None")
+    End Function
+
+    <Fact>
+    Public Sub LaysABarTheDaylightOpeningInFromEachChosenSide()
+        Dim pattern = LoadPrairie("Top & Bottom", "Left & Right")
+        pattern.ApplyLayout()
+
+        Assert.Equal("WeltaRia.GrillePattern.GP1302", pattern.GetType().FullName)
+        Dim horizontal = pattern.GrilleBars.Where(Function(b) Math.Abs(b.DrawStartY - b.DrawEndY) < 0.001).Select(Function(b) b.DrawStartY).OrderBy(Function(y) y)
+        Dim vertical = pattern.GrilleBars.Where(Function(b) Math.Abs(b.DrawStartX - b.DrawEndX) < 0.001).Select(Function(b) b.DrawStartX).OrderBy(Function(x) x)
+        Assert.Equal({4.0F, 32.0F}, horizontal.ToArray(), New SingleComparer)
+        Assert.Equal({4.0F, 20.0F}, vertical.ToArray(), New SingleComparer)
+
+        ' Only the head: one bar 4 below it, across the opening.
+        pattern = LoadPrairie("Top Only", "None")
+        pattern.ApplyLayout()
+        Dim bar = Assert.Single(pattern.GrilleBars)
+        Assert.Equal({0.0F, 32.0F, 24.0F, 32.0F}, {bar.DrawStartX, bar.DrawStartY, bar.DrawEndX, bar.DrawEndY}, New SingleComparer)
+    End Sub
+
+    Private Class SingleComparer
+        Implements IEqualityComparer(Of Single)
+        Public Overloads Function Equals(a As Single, b As Single) As Boolean Implements IEqualityComparer(Of Single).Equals
+            Return Math.Abs(a - b) < 0.001
+        End Function
+        Public Overloads Function GetHashCode(a As Single) As Integer Implements IEqualityComparer(Of Single).GetHashCode
+            Return 0
+        End Function
+    End Class
+
+End Class
