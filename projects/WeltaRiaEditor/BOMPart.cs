@@ -1,0 +1,7 @@
+namespace WeltaRiaEditor
+{
+    /// <summary>A bill-of-materials record a simple rule targets (its ID is kept beside it on the rule).</summary>
+    public class BOMPart
+    {
+    }
+}

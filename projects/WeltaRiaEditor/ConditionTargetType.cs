@@ -1,0 +1,29 @@
+namespace WeltaRiaEditor
+{
+    public enum ConditionTargetType
+    {
+        AU,
+        AUS,
+        AllUnits,
+        AllUnitsSubUnits,
+        Any,
+        AnyObject,
+        AnySubObject,
+        AnySubObjectOfAnyObject,
+        AnyUnitOrSubunit,
+        Assembly,
+        CheckMulls,
+        CheckSinglePiece,
+        CheckSubUnit,
+        FirstObject,
+        MullIntersection,
+        PassIfNoMatchingTarget,
+        Single,
+        Subunit,
+        ThisUnitOrSubunit,
+        US,
+        Unit,
+        UnitAndSubunits,
+        Window
+    }
+}

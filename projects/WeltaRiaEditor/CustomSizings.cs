@@ -1,0 +1,15 @@
+namespace WeltaRiaEditor
+{
+    public enum CustomSizings
+    {
+        Height,
+        NoCustomSizing,
+        NoValue,
+        None,
+        NotSet,
+        NotSpecified,
+        Undefined,
+        Width,
+        WidthHeight
+    }
+}

@@ -1,0 +1,10 @@
+namespace WeltaRiaEditor
+{
+    public enum DetailDrawingType
+    {
+        BITMAP,
+        Drawing,
+        GridLine,
+        Photo
+    }
+}

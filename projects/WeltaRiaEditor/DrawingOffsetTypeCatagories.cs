@@ -1,0 +1,14 @@
+namespace WeltaRiaEditor
+{
+    public enum DrawingOffsetTypeCatagories
+    {
+        DLO,
+        DLOOffset,
+        Detail,
+        FrameToSlab,
+        Glass,
+        GlassOffset,
+        Prefit,
+        UNDEFINED
+    }
+}

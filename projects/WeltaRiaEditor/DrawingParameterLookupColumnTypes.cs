@@ -1,0 +1,12 @@
+namespace WeltaRiaEditor
+{
+    public enum DrawingParameterLookupColumnTypes
+    {
+        GrilleApp,
+        GrillePattern,
+        NotSet,
+        Output,
+        SimpleRuleQuestion,
+        Template
+    }
+}

@@ -1,0 +1,13 @@
+namespace WeltaRiaEditor
+{
+    public enum DrawingRuleTypes
+    {
+        DetailDrawing,
+        GetCalculateDrawingRules,
+        GetDetailDrawingRules,
+        GetParameterRules,
+        SetParameterValue,
+        SetParametric,
+        ShowDetailDrawing
+    }
+}

@@ -1,0 +1,8 @@
+namespace WeltaRiaEditor
+{
+    public enum EntryDoorCallSizeFilterLevel
+    {
+        Door,
+        Sidelite
+    }
+}

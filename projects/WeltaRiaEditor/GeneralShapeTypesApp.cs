@@ -1,0 +1,10 @@
+namespace WeltaRiaEditor
+{
+    public enum GeneralShapeTypesApp
+    {
+        Polygon,
+        Radius,
+        Rectangle,
+        Special
+    }
+}

@@ -1,0 +1,13 @@
+namespace WeltaRiaEditor
+{
+    public enum GlassImageLocation
+    {
+        Back,
+        BehindSlab,
+        BottomGA,
+        Front,
+        FrontOfSlab,
+        InFrontOfSlab,
+        PickView
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRiaEditor
+{
+    public enum LimitationUserTypes
+    {
+        External
+    }
+}

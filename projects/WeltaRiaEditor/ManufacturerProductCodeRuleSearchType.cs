@@ -1,0 +1,15 @@
+namespace WeltaRiaEditor
+{
+    public enum ManufacturerProductCodeRuleSearchType
+    {
+        All,
+        Contains,
+        Custom,
+        EndsWith,
+        Global,
+        None,
+        RegEx,
+        Regex,
+        StartsWith
+    }
+}

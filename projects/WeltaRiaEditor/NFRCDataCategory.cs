@@ -1,0 +1,10 @@
+namespace WeltaRiaEditor
+{
+    public enum NFRCDataCategory
+    {
+        Configuration,
+        Metadata,
+        Output,
+        PrimaryKey
+    }
+}
