@@ -293,6 +293,10 @@ namespace WeltaRiaEditor
         MultiChoiceAnswer,
         FreeText,
         FreeNumeric,
+        AnswerQuestion,
+        FreeTextAnswerQuestion,
+        FreeTextValueQuestion,
+        ValueQuestion,
     }
     
     public enum QuestionExtraFieldType {
@@ -324,6 +328,10 @@ namespace WeltaRiaEditor
         FreeNumeric,
         FreeText,
         MultiChoiceText,
+        FreePricedChoice,
+        MultiChoice,
+        Numeric,
+        NumericWithConversion,
     }
     
     public enum QuickCodeTypes {
@@ -546,6 +554,10 @@ namespace WeltaRiaEditor
         NFRCField,
         LayoutQuestion,
         Looks,
+        CommonQuestion,
+        DataItemQuestion,
+        InvalidSimpleRuleQuestion,
+        SystemValueQuestion,
     }
     
     /// <summary>
@@ -614,6 +626,10 @@ namespace WeltaRiaEditor
         GrilleAppPatternDisplayPropertyOverride,
         GrilleApplicationAnswersDisplayPropertyOverride,
         Steps,
+        DoorApplicationLimitation,
+        GlassApplicationLimitation,
+        GrilleApplicationLimitation,
+        WindowApplicationLimitation,
     }
     
     /// <summary>

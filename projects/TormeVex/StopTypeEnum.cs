@@ -11,6 +11,7 @@ namespace TormeVex
         e_Warning,
         LineCanceled,
         None,
-        ST_NO_STOP
+        ST_NO_STOP,
+        DON_T_STOP,
     }
 }

@@ -3,5 +3,6 @@ namespace WeltaRia.Data
     /// <summary>The role of a nomenclature version.</summary>
     public enum NomenclatureRoles
     {
+        Catalog,
     }
 }

@@ -29,6 +29,7 @@ namespace WeltaRia
         AlwaysDisplay,
         Yes,
         SkipValidationContinueLogic,
-        ufPercentP
+        ufPercentP,
+        Normal,
     }
 }

@@ -64,6 +64,7 @@ namespace WeltaRia
         knOutsideFacing,
         knRightFacing,
         wpLeft,
-        wpRight
+        wpRight,
+        NotSupported,
     }
 }

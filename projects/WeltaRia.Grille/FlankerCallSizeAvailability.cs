@@ -6,6 +6,7 @@ namespace WeltaRia
         NoSizes,
         OneOrMoreSizes,
         Independent,
-        CanCallSize
+        CanCallSize,
+        NotSpecified,
     }
 }

@@ -3,6 +3,7 @@ namespace WeltaRia
     /// <summary>The kinds of layout question of a window set.</summary>
     public enum LayoutQuestionTypes
     {
-        Standard
+        Standard,
+        Other,
     }
 }

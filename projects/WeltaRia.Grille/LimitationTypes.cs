@@ -6,6 +6,9 @@ namespace WeltaRia
         accessory,
         Information,
         NumericMinMax,
-        Window
+        Window,
+        ManualDrawing,
+        NeutralPost,
+        None,
     }
 }

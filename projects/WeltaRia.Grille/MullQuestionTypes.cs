@@ -7,6 +7,7 @@ namespace WeltaRia
         AnswerBased,
         Float,
         MCHoriz,
-        SELECTIONLIST
+        SELECTIONLIST,
+        FreeNumeric,
     }
 }

@@ -1,7 +1,8 @@
 namespace WeltaRiaEditor
 {
-    /// <summary>A bill-of-materials record a simple rule targets (its ID is kept beside it on the rule).</summary>
+    /// <summary>A bill-of-materials record a simple rule targets (its list finds it by ID).</summary>
     public class BOMAssembly
     {
+        public int ID { get; set; }
     }
 }

@@ -7,7 +7,7 @@ namespace WeltaRiaEditor
     public static class EnumUIStaticLibrary
     {
         /// <summary>The value's localized name, or the value's own name where the resources hold none.</summary>
-        public static string GetLocalizedName(this Enum value, ResourceManager resourceManager)
+        public static string GetLocalizedName<TEnum>(this TEnum value, ResourceManager resourceManager)
         {
             string name = value.ToString();
             string text = resourceManager == null ? null : resourceManager.GetString(value.GetType().Name + "_" + name);

@@ -18,3 +18,5 @@ namespace WeltaRia.BusinessLogic.Participants
     /// <summary>The participants' entity collection that 273's rule helpers name by an alias (they use no member of it).</summary>
     public class EntityCollection { }
 }
+namespace ZALDETIA.PKTools.DBInterface { }
+namespace ZALDETIA.PKTools.DBInterface.RecordsV2 { }
