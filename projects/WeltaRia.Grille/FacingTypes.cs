@@ -66,6 +66,7 @@ namespace WeltaRia
         wpLeft,
         wpRight,
         LEFTHAND,
-        RIGHTHAND
+        RIGHTHAND,
+        NotSupported,
     }
 }

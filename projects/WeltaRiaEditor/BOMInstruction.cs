@@ -1,0 +1,8 @@
+namespace WeltaRiaEditor
+{
+    /// <summary>A bill-of-materials record a simple rule targets (its list finds it by ID).</summary>
+    public class BOMInstruction
+    {
+        public int ID { get; set; }
+    }
+}
