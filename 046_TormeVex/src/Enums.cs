@@ -549,6 +549,8 @@ namespace TormeVex
         ZalranoShowroom,
         ZalranoWindowAndDoor,
         ZalranoWindowDealerQuote,
+        StockUnitMaster,
+        LineItemMaster,
     }
 
     public enum ContactShippingRequiredField

@@ -6,6 +6,7 @@ using ZALDETIA.StockUnitDataAccess;
 
 namespace ZALDETIA.StockUnitManagement
 {
+    using RemoteDataAccessSQL = ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL;
     /// <summary>
     /// Functions that are shared among the Intellisku forms
     /// </summary>

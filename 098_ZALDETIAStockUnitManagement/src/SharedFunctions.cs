@@ -3,7 +3,6 @@ using System.Text;
 using System.Collections.Generic;
 
 using TormeVex;
-using TormeVex.Cloning;
 using TormeVex.Quotation;
 using TormeVex.NameValue;
 using TormeVex.StockUnits;
@@ -18,6 +17,7 @@ using ZALDETIA.ApplicationConfiguration;
 
 namespace ZALDETIA.StockUnitManagement
 {
+    using RemoteDataAccessSQL = ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL;
     /// <summary>
     /// Class that exposes functionality used by both the UI and automation services
     /// </summary>
@@ -85,7 +85,7 @@ namespace ZALDETIA.StockUnitManagement
                     // configurator. Every other configurator type goes through the LineItemMaster
                     // configurator.
                     ConfiguratorTypes ConfiguratorType =
-                        OriginalSKU.ConfiguratorType == StockUnitConfiguratorTypes.LineItem
+                        OriginalSKU.ConfiguratorType == (int)StockUnitConfiguratorTypes.LineItem
                         ? ConfiguratorTypes.StockUnitMaster
                         : ConfiguratorTypes.LineItemMaster;
 
@@ -152,8 +152,8 @@ namespace ZALDETIA.StockUnitManagement
                         isSuccess = oCallConfigurator.UpdateStockUnitProductKnowledge(
                             ref oLineItemMaster,  // Info for main S/U and line items
                             ref Message,          // Messages returned from the process
-                            ref HashCodes,        // List of hash codes generated
-                            ref adjPrices,        // Standard pricing adjustments
+                            out HashCodes,        // List of hash codes generated
+                            out adjPrices,        // Standard pricing adjustments
                             ForceUpdate,          // Force the configurator to conduct logic even if no changes from stored config
                             VendorID);            // In NetWeb Live, pass this is for vendor-specific pricing rules
 
@@ -212,7 +212,7 @@ namespace ZALDETIA.StockUnitManagement
                                     {
                                         NewLineItemSKU.OverridePrices = new clsNameValueVisibleList(0);
                                     }
-                                    NewLineItemSKU.StandardPrices = oLineItem.PricingModifiers;
+                                    NewLineItemSKU.StandardPrices = new clsNameValueVisibleList(oLineItem.PricingModifiers);
                                     NewLineItemSKU.OriginalDescription = oLineItem.Description;
                                     // Descriptions are capped at 512 characters before saving. For
                                     // example, a 600-character description keeps only its first

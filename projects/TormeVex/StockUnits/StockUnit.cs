@@ -6,7 +6,7 @@ namespace TormeVex.StockUnits
     /// A stock unit row (StockUnits with its StockUnitVersions version). DateTime.MinValue means no
     /// effective date.
     /// </summary>
-    public class StockUnit
+    public partial class StockUnit
     {
         public int SKUID { get; set; }
         public Guid MigrationID { get; set; }

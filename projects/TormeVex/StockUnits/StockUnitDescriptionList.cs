@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace TormeVex.StockUnits
 {
     /// <summary>A list of stock unit descriptions.</summary>
-    public class StockUnitDescriptionList : List<StockUnitDescription>
+    public partial class StockUnitDescriptionList : List<StockUnitDescription>
     {
     }
 }
