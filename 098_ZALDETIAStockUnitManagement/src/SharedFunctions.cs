@@ -212,7 +212,7 @@ namespace ZALDETIA.StockUnitManagement
                                     {
                                         NewLineItemSKU.OverridePrices = new clsNameValueVisibleList(0);
                                     }
-                                    NewLineItemSKU.StandardPrices = new clsNameValueVisibleList(oLineItem.PricingModifiers);
+                                    NewLineItemSKU.StandardPrices = oLineItem.PricingModifiers;
                                     NewLineItemSKU.OriginalDescription = oLineItem.Description;
                                     // Descriptions are capped at 512 characters before saving. For
                                     // example, a 600-character description keeps only its first

@@ -74,7 +74,7 @@ namespace TormeVex.Quotation
         public string DealerMiscTaxable { get; set; }
         public bool SpecialOrderApprovalSaved { get; set; }
         public List<TormeVex.NameValue.DiscountCode> DiscountCodes { get; set; }
-        public List<TormeVex.NameValue.clsNameValueVisible> PricingModifiers { get; set; }
+        public NameValue.clsNameValueVisibleList PricingModifiers { get; set; }
 
         public AssemblyTypes AssemblyType { get; set; }
         public LineItemRetentionList Retentions { get; set; }
