@@ -7,7 +7,7 @@ namespace WeltaRia
     /// A list of windows: the windows of a window set or a rule, a window's sub-units. The rules
     /// read it as the ArrayList it is, and index it as windows (or take them as a sequence of windows).
     /// </summary>
-    public partial class WindowList : ArrayList, IEnumerable<AWindow>
+    public partial class WindowList : ModelArrayList<AWindow>
     {
         public WindowList()
         {
@@ -17,18 +17,6 @@ namespace WeltaRia
         {
             foreach (AWindow window in Windows)
                 Add(window);
-        }
-
-        public new AWindow this[int index]
-        {
-            get { return (AWindow)base[index]; }
-            set { base[index] = value; }
-        }
-
-        IEnumerator<AWindow> IEnumerable<AWindow>.GetEnumerator()
-        {
-            foreach (AWindow window in this)
-                yield return window;
         }
     }
 }
