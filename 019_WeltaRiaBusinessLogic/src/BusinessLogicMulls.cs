@@ -247,7 +247,7 @@ namespace WeltaRia.BusinessLogic
         {
             // The first joint's option list is narrowed in place to options whose backend names
             // appear for every joint. The array must not be empty.
-            List<WeltaRia.PhysicalModel.MullOption> lAllowedOptions = mullHelpers[0].GetAllowedMullOptions();
+            List<MullOption> lAllowedOptions = mullHelpers[0].GetAllowedMullOptions();
             CurrentOption = mullHelpers[0].Mull.SelectedMullOption;
             for (int i = 1; i < mullHelpers.Length; i++)
             {
@@ -267,13 +267,13 @@ namespace WeltaRia.BusinessLogic
                         }
                     }
                 }
-                List<WeltaRia.PhysicalModel.MullOption> laoAllowed = mullHelpers[i].GetAllowedMullOptions();
+                List<MullOption> laoAllowed = mullHelpers[i].GetAllowedMullOptions();
                 // The loop runs backwards so that RemoveAt does not skip the following entry.
                 for (int j = lAllowedOptions.Count - 1; j >= 0; j--)
                 {
                     string bName = lAllowedOptions[j].BackendName;
                     bool bFound = false;
-                    foreach(WeltaRia.PhysicalModel.MullOption mo in laoAllowed)
+                    foreach(MullOption mo in laoAllowed)
                     {
                         if (mo.BackendName == bName)
                         {
@@ -291,7 +291,7 @@ namespace WeltaRia.BusinessLogic
             return lAllowedOptions;
         }
 
-        public static AnswerList GetCommonMullAnswers(WeltaRia.PhysicalModel.MullList mulls, out bool CurrentAnswerIsCustom, out MullAnswer CurrentAnswer, out float CurrentFloatValue, MullHelper[] mullHelpers)
+        public static AnswerList GetCommonMullAnswers(MullList mulls, out bool CurrentAnswerIsCustom, out MullAnswer CurrentAnswer, out float CurrentFloatValue, MullHelper[] mullHelpers)
         {
             // A joint counts as custom when it is marked custom or has no answer. The shared flag
             // is true only if every joint counts as custom.
@@ -347,7 +347,7 @@ namespace WeltaRia.BusinessLogic
             return lAllowedAnswers;
         }
 
-        public static string GetAlternateAttributes(ExtensibleMullQuestion Question, string attribute, WeltaRia.PhysicalModel.MullList mulls, out AdditionalAttribute[] aAdditional, AWindowGroup WindowGroup, ParadigmPlusAppConfig ConfiguratorConfig)
+        public static string GetAlternateAttributes(ExtensibleMullQuestion Question, string attribute, MullList mulls, out AdditionalAttribute[] aAdditional, AWindowGroup WindowGroup, ParadigmPlusAppConfig ConfiguratorConfig)
         {
             string ret = string.Empty;
             aAdditional = null;
@@ -765,7 +765,7 @@ namespace WeltaRia.BusinessLogic
                             // result fits the narrowest range across the selection. For example,
                             // ranges 10..40 and 20..50 turn 5 into 20 and 60 into 40. Aligned
                             // joints do not take part in the clamping.
-                            tmpValue = TormeVex.Math.BoundF(tmpValue, mull.MinValue, mull.MaxValue);
+                            tmpValue = TormeVex.GeneralMath.BoundF(tmpValue, mull.MinValue, mull.MaxValue);
                         }
                     }
 

@@ -3,7 +3,7 @@ using TormeVex.ProductGroups;
 namespace WeltaRia
 {
     /// <summary>A question of an extensible mull option.</summary>
-    public class ExtensibleMullQuestion : Question, TormeVex.ProductGroups.ProductGroupInterface
+    public partial class ExtensibleMullQuestion : Question, TormeVex.ProductGroups.ProductGroupInterface
     {
 
         public bool CallQuestionChangeLogic { get; set; }

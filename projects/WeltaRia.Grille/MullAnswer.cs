@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>An answer of a mull.</summary>
-    public class MullAnswer : Answer
+    public partial class MullAnswer : Answer
     {
 
 

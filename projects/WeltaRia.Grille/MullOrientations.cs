@@ -16,6 +16,8 @@ namespace WeltaRia
         Parallel,
         pkOrientationHorizontal,
         VerticalMull,
-        NONE_SET
+        NONE_SET,
+        // A horizontal mull's size is a height.
+        HeightWise = Horizontal
     }
 }

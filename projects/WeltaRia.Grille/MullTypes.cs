@@ -148,6 +148,7 @@ namespace WeltaRia
         CB,
         MID,
         NEAR_CABINET,
-        TB
+        TB,
+        AnswersDiffer = -1
     }
 }

@@ -148,6 +148,8 @@ namespace WeltaRia
         SimpleString,
         MULTIPLECHOICERADIO,
         Vert_Division_With_Text,
-        Vert_Division_YN
+        Vert_Division_YN,
+        Explicit,
+        Implicit
     }
 }
