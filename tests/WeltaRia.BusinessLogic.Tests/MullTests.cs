@@ -197,6 +197,11 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Same(mull.Answers[1], mull.CurrentAnswer);
             Assert.Equal(2f, mull.Width);
             Assert.True(BusinessLogicMulls.ValidateMulls(true, group, helpers, AnsweredBy.User));
+
+            // A typed width is brought within the mull's range.
+            Mull typed = new Mull(MullOrientations.Vertical) { QuestionType = MullQuestionTypes.NumberEntry, IsCustom = true, MinValue = 10f, MaxValue = 40f, Value = 45f };
+            Assert.False(BusinessLogicMulls.ValidateMulls(true, group, new[] { new MullHelper(typed, group) }, AnsweredBy.User));
+            Assert.Equal(40f, typed.Value);
         }
 
         [Fact]

@@ -146,21 +146,20 @@ namespace WeltaRia
             return mirrored;
         }
 
-        /// <summary>The window sets to lay out again after the mull (and, with Mirror, its mirror) changed.</summary>
+        /// <summary>
+        /// The window sets to lay out again after the mull (and, with Mirror, its mirror, which
+        /// divides the same set) changed: its window set, or those a window group's mull joins.
+        /// </summary>
         public WindowsetList GetWindowSetsForFillWindows(bool Mirror)
         {
             WindowsetList windowSets = new WindowsetList();
-            List<Mull> changed = Targets(Mirror);
-            foreach (Mull mull in changed)
+            if (windowSet != null)
             {
-                if (windowSet != null)
-                {
-                    windowSets.Add(windowSet);
-                    continue;
-                }
-                foreach (WindowsetList sides in new[] { mull.LeftWindowSets, mull.RightWindowSets, mull.TopWindowSets, mull.BottomWindowSets })
-                    windowSets.AddRange(sides.FindAll(ws => !windowSets.Contains(ws)));
+                windowSets.Add(windowSet);
+                return windowSets;
             }
+            foreach (WindowsetList sides in new[] { Mull.LeftWindowSets, Mull.RightWindowSets, Mull.TopWindowSets, Mull.BottomWindowSets })
+                windowSets.AddRange(sides.FindAll(ws => !windowSets.Contains(ws)));
             return windowSets;
         }
 
