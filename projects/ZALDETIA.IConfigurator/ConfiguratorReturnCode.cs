@@ -6,5 +6,8 @@ namespace WeltaRia
         Success,
         ReturnToCaller,
         ForceNomenclaturePKTest,
+        Finished,
+        Cancelled,
+        Error,
     }
 }

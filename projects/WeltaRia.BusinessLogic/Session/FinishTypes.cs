@@ -1,0 +1,12 @@
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>How a line is finished: what the session does once the line is written.</summary>
+    public enum FinishTypes
+    {
+        FinishAndExit,
+        FinishAndNext,
+        FinishAndNew,
+        FinishAndCopy,
+        LINE_ITEM,
+    }
+}
