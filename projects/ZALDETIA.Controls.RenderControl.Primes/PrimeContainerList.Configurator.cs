@@ -1,0 +1,16 @@
+using System.Collections;
+
+namespace ZALDETIA.Controls.RenderControl.Primes
+{
+    /// <summary>The prime containers of one drawing, as a window group gives them.</summary>
+    public class PrimeContainerList : ArrayList
+    {
+        public PrimeContainerList()
+        {
+        }
+
+        public PrimeContainerList(ICollection primeContainers) : base(primeContainers)
+        {
+        }
+    }
+}
