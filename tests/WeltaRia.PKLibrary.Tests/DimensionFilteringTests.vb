@@ -1,0 +1,79 @@
+Imports System.IO
+Imports WeltaRia
+Imports WeltaRia.PKLibrary
+Imports Xunit
+
+''' <summary>
+''' The C# dimension logic (260, in PK library 1020), created by the class factory as the
+''' configurator does, filtering a windowset's dimensions.
+''' </summary>
+Public Class DimensionFilteringTests
+
+    Private Shared ReadOnly BuildOutput As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin"))
+
+    Private Shared Function NewDimensionLogic() As NonCS_DimensionLogic
+        Dim factory As New TelvoTia
+        factory.Initialize(False, Nothing, BuildOutput, "Company", BuildOutput, Nothing, CompiledPKDLLTypes.VBNET, Nothing, Nothing,
+                           -1, False, False, String.Empty, False, False, PKCacheLogLevels.None, False)
+        Return DirectCast(factory.GetObject("pklibrary", "1020", "NonCS_DimensionLogic", 0), NonCS_DimensionLogic)
+    End Function
+
+    Private Shared Function AddDimension(ByVal windowset As AWindowset, ByVal name As String, ParamArray answers As String()) As Dimension
+        Dim oDimension As New Dimension With {.BackendName = name, .DisplayName = name}
+        For Each answer As String In answers
+            oDimension.Answers.Add(New Answer With {.BackendName = answer, .DisplayName = answer})
+        Next
+        windowset.Dimensions.Add(oDimension)
+        Return oDimension
+    End Function
+
+    Private Shared Function TwoUnitWindowset(ByVal measuredBy As String) As Windowset
+        Dim windowset As New Windowset With {.TipToTipGlassVisible = True}
+        windowset.Windows.Add(New Window)
+        windowset.Windows.Add(New Window)
+        Dim measurementType = AddDimension(windowset, "TipToTip Measurement Type", "Frame Size", "Glass", "Rough Opening")
+        measurementType.CurrentAnswer = measurementType.Answers(measuredBy)
+        For Each name In {"Overall Frame Width", "Overall Frame Height", "TipToTip Width", "Desired Width", "Facing"}
+            AddDimension(windowset, name)
+        Next
+        AddDimension(windowset, "Split Dimension", "1/2-1/2", "1/3-1/3-1/3", "1/3-1/2")
+        Return windowset
+    End Function
+
+    <Fact>
+    Public Sub AWindowsetMeasuredByGlassEntersItsGlassSizeAndLocksItsFrame()
+        Dim windowset = TwoUnitWindowset("Glass")
+
+        NewDimensionLogic().StandardWindowsetDimensionFiltering(windowset)
+
+        Dim dimensions = windowset.Dimensions
+        ' Rough opening is not offered by the base library; glass is, as the windowset turns it on.
+        Assert.Equal({True, True, False}, dimensions("TipToTip Measurement Type").Answers.Select(Function(a) a.Visible).ToArray())
+        Assert.Equal("Glass", dimensions("TipToTip Measurement Type").CurrentAnswerBackendName)
+        Assert.True(dimensions("Overall Frame Width").Visible)
+        Assert.True(dimensions("Overall Frame Width").Locked)
+        Assert.True(dimensions("TipToTip Width").Visible)
+        Assert.False(dimensions("TipToTip Width").Locked)
+        Assert.Equal("Glass Width", dimensions("TipToTip Width").DisplayName)
+        Assert.False(dimensions("Desired Width").Visible)
+        Assert.False(dimensions("Facing").Visible)
+        ' Two units: only the halves split them whole.
+        Assert.Equal({True, False, False}, dimensions("Split Dimension").Answers.Select(Function(a) a.Visible).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub AFrameSizedWindowsetKeepsItsFrameEditableAndAnUnassignedOneIsRefused()
+        Dim windowset = TwoUnitWindowset("Frame Size")
+        Dim logic = NewDimensionLogic()
+
+        logic.StandardWindowsetDimensionFiltering(windowset)
+
+        Assert.False(windowset.Dimensions("Overall Frame Width").Locked)
+        Assert.False(windowset.Dimensions("TipToTip Width").Visible)
+        Assert.Equal("TipToTip Width", windowset.Dimensions("TipToTip Width").DisplayName)
+
+        windowset.Dimensions.Remove(windowset.Dimensions("TipToTip Measurement Type"))
+        Assert.ThrowsAny(Of Exception)(Sub() logic.StandardWindowsetDimensionFiltering(windowset))
+    End Sub
+
+End Class
