@@ -100,11 +100,11 @@ Partial Public Class PkTransformLogic
             End If
         Next
 
-        Dim offset As New WeltaRia.OffsetSettings
+        Dim offset As New OffsetSettings
         'The actual sight line is calculated from the outside of frame
         'to outside of frame on all sides, so set offset to zero instead of 0.125 inside the frame
         'as PK does.  But desired offsets is 0.25
-        offset = New WeltaRia.OffsetSettings(0.25, 0.25, 0.25, 0.25).GenerateInverseOffsetSettings
+        offset = New OffsetSettings(0.25, 0.25, 0.25, 0.25).GenerateInverseOffsetSettings
 
         Dim ADP As AAdvacnedDrawingParametric = GetWrappingADP(SourceWrap)
 
@@ -160,8 +160,8 @@ Partial Public Class PkTransformLogic
     ''' </summary>
     Public Function GetWrappingADP(ByVal SourceWrap As WeltaRia.AVSAWrapping) As AAdvacnedDrawingParametric
 
-        Dim polyout As New WeltaRia.Drawing.GeneralShapeParametric
-        Dim CompSegs() As SharedLibrary.CompSegment = SharedLibrary.CalcComLengthHelpers.GetConfigurationsCompSegs(SourceWrap.Windows)
+        Dim polyout As New GeneralShapeParametric
+        Dim CompSegs() As CompSegment = SharedLibrary.CalcComLengthHelpers.GetConfigurationsCompSegs(SourceWrap.Windows)
 
 
 

@@ -23,6 +23,13 @@ Partial Public Class SharedLibrary
             Return GetConfigurationsCompSegs(oWindows, SortClockwise, UseADPIfAvailable OrElse UseImprovedADPLogic)
         End Function
 
+        ''' <summary>The component segments of a wrapping's windows (the wrapping holds them as a list of units).</summary>
+        Public Shared Function GetConfigurationsCompSegs(ByVal oWindows As List(Of AWindow)) As CompSegment()
+            Dim oWindowList As New WindowList
+            oWindowList.AddRange(oWindows)
+            Return GetConfigurationsCompSegs(oWindowList)
+        End Function
+
     End Class
 
 End Class

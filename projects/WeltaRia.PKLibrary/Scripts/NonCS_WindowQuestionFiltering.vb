@@ -1,7 +1,7 @@
 ' The generic question filtering base of the PK library's generated question filtering scripts (GeneratedScript_WindowQuestionFiltering), which no
 ' part holds: the hooks the configurator calls, each overridden by the generated script or the PK's
 ' own class. 
-Public MustInherit Class NonCS_WindowQuestionFiltering
+Partial Public MustInherit Class NonCS_WindowQuestionFiltering
     Inherits VSAPKLibrary
 
     ''' <summary>The window a custom question filter condition is evaluated for.</summary>

@@ -1,0 +1,17 @@
+namespace WeltaRia
+{
+    /// <summary>
+    /// What a question and a dimension have in common for the PK library's rating rules (262): the
+    /// kind of question, its answers and its current answer.
+    /// </summary>
+    public interface ICommonQAndA
+    {
+        QuestionTypes QuestionType { get; }
+        AnswerList Answers { get; }
+        Answer CurrentAnswer { get; }
+    }
+
+    public partial class Question : ICommonQAndA
+    {
+    }
+}
