@@ -2,7 +2,7 @@ Imports WeltaRia
 
 
 Partial Public Class GrilleRatingScript
-    Inherits WeltaRia.GeneratedScript_TransformLogic
+    Inherits GeneratedScript_TransformLogic
 #Region "Ratings Lookup"
     ''' <summary>
     ''' Rule lookups are cached in the PropertyBag under "CS_RRs", so repeated lookups with the same

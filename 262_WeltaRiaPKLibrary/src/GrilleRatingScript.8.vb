@@ -6,7 +6,7 @@ Imports TormeVex
 Imports ZALDETIA.DataAccess
 
 Partial Public Class GrilleRatingScript
-    Inherits WeltaRia.GeneratedScript_TransformLogic
+    Inherits GeneratedScript_TransformLogic
 
 
 #Region " Transform: BeforeMullQuestionChangeWS "

@@ -246,7 +246,7 @@ Partial Public Class GrilleRatingScript
         'Therefore we do not want to run this for stile rail and door items.
     End Sub
 
-    Public Overrides Sub AfterGrillesAppliedToWindow(ByVal SourceEngine As WeltaRia.AGrilleEngine, ByVal SourceWindow As WeltaRia.AWindow)
+    Public Overrides Sub AfterGrillesAppliedToWindow(ByVal SourceEngine As WeltaRia.Grille.AGrilleEngine, ByVal SourceWindow As WeltaRia.AWindow)
         MyBase.AfterGrillesAppliedToWindow(SourceEngine, SourceWindow)
 
         'Adding Grille Division Type questions for Every application.
@@ -481,7 +481,7 @@ Partial Public Class GrilleRatingScript
         End If
     End Sub
 
-    Public Overrides Sub AfterGrillesApplied(ByVal SourceEngine As WeltaRia.AGrilleEngine)
+    Public Overrides Sub AfterGrillesApplied(ByVal SourceEngine As WeltaRia.Grille.AGrilleEngine)
         MyBase.AfterGrillesApplied(SourceEngine)
         If Not SourceEngine Is Nothing Then
             For Each oWindow As AWindow In SourceEngine.Windows
