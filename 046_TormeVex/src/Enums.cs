@@ -551,6 +551,16 @@ namespace TormeVex
         ZalranoWindowDealerQuote,
         StockUnitMaster,
         LineItemMaster,
+        Install,
+        Discount,
+        Note,
+        Comment,
+        LinearFootageUnit,
+        None,
+        Standard = WindowAndDoor,
+        Manual = ManualLineType,
+        Charge = ChargeLine,
+        LinearFootage_LegacyClose = CancellationFee,
     }
 
     public enum ContactShippingRequiredField

@@ -6,6 +6,7 @@ namespace TormeVex
         Quotes,
         WarrantyPortal,
         Configurator,
-        None
+        None,
+        ServiceOrdersOnCompany,
     }
 }

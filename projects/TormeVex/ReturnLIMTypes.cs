@@ -3,6 +3,8 @@ namespace TormeVex
     public enum ReturnLIMTypes
     {
         NONE,
+        ReturnLIM,
+        NotReturnLIM = NONE,
 
     }
 }

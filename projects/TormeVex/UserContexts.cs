@@ -5,6 +5,7 @@ namespace TormeVex
     public enum UserContexts
     {
         Dealer = 1,
-        Order
+        Order,
+        WhiteTailCommandCenter,
     }
 }

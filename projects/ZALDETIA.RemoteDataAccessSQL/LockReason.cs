@@ -15,6 +15,8 @@ namespace ZALDETIA.IDataAccess
         ForMe,
         Locked,
         Available,
-        ForOrderProcess
+        ForOrderProcess,
+        Verified = Locked,
+        BeingProcessed = ServerProcessing,
     }
 }

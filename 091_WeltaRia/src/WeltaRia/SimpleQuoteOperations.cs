@@ -17,7 +17,7 @@ namespace WeltaRia
     /// <summary>
     /// A class for working with quotes.
     /// </summary>
-    public class SimpleQuoteOperations
+    public partial class SimpleQuoteOperations
     {
         /// <summary>
         /// Line item master saves and deletes on the remote path go through this manager, which

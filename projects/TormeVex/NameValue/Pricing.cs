@@ -3,7 +3,7 @@ using System;
 namespace TormeVex.NameValue
 {
     /// <summary>The price mod helpers ModGroup calls.</summary>
-    public static class Pricing
+    public static partial class Pricing
     {
         /// <summary>The gross margin in percent of the price over the cost; null when the price is 0.</summary>
         public static decimal? CalculateGrossMarginFromPrice(decimal price, decimal cost)

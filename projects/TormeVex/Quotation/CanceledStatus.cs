@@ -6,6 +6,7 @@ namespace TormeVex.Quotation
         Active,
         Canceled,
         Line,
-        None
+        None,
+        Yes = Canceled,
     }
 }

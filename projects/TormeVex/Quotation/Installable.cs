@@ -8,5 +8,6 @@ namespace TormeVex.Quotation
         ModifiedInstall = 3,
         /// <summary>The line that charges a master's installation; its quantity may be negative.</summary>
         InstallationLine = 4,
+        ManufacturerInstalled,
     }
 }

@@ -29,6 +29,12 @@ namespace TormeVex.Quotation
         Quote,
         New_quote,
         Unknown,
-        Inactive
+        Inactive,
+        Planning,
+        Rush,
+        CreatedAsPO,
+        POSent,
+        WorkingWithEngineering,
+        Work = Working,
     }
 }

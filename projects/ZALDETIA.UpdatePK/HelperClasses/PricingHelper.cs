@@ -1,0 +1,40 @@
+using TormeVex.NameValue;
+using TormeVex.Quotation;
+using WeltaRia.ProgrammingPoints;
+using ZALDETIA.ApplicationObject;
+
+namespace ZALDETIA.HelperClasses
+{
+    /// <summary>The quote repricing 293's EditItemShared runs after its line changes.</summary>
+    public static class PricingHelper
+    {
+        /// <summary>A customer discount is applied to the quote's lines unless the quote is read-only (or reordered by a user who may not).</summary>
+        public static bool CanUpdateQuoteDiscount(float customerDiscount, clsQuotation quote, clsApplicationObject appObject, bool reOrderQuote = true)
+        {
+            return quote != null && !quote.ReadOnly && reOrderQuote;
+        }
+
+        /// <summary>Reprices the brand's lines at the quote's margin, each between the margin hooks.</summary>
+        public static void UpdateMarginWithTieredPromotion(AProgrammingPoints programmingPoints, clsQuotation quote, clsApplicationObject appObject, bool useCustomerListPriceCodes,
+            LineItemMasterList lines, int brandID, bool updateAll = false, LineItemMasterList linesNotToReprice = null)
+        {
+            foreach (clsLineItemMaster line in lines)
+            {
+                if (line.BrandID != brandID || (linesNotToReprice != null && linesNotToReprice.Contains(line)))
+                    continue;
+                programmingPoints.BeforeUpdateMargin(new BeforeUpdateMarginParameters(BeforeUpdateMarginParametersTypes.LineItemMaster, quote, line, null, appObject));
+                appObject.UpdateMarginFromQuote(line, quote, updateAll, useCustomerListPriceCodes);
+                programmingPoints.AfterUpdateMargin(new AfterUpdateMarginParameters(AfterUpdateMarginParametersTypes.LineItemMaster, quote, line, null, appObject));
+            }
+        }
+
+        /// <summary>Applies the customer discount to every line of the quote.</summary>
+        public static void UpdateQuoteAfterLineChanges(clsQuotation quote, float customerDiscount, clsApplicationObject appObject, AProgrammingPoints programmingPoints)
+        {
+            if (!CanUpdateQuoteDiscount(customerDiscount, quote, appObject))
+                return;
+            foreach (clsLineItemMaster line in quote.LineItemMasters)
+                Pricing.UpdatePricing(line, customerDiscount, appObject.AppConfig.DiscountUserEnteredParts);
+        }
+    }
+}

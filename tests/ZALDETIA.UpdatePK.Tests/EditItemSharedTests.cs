@@ -1,0 +1,140 @@
+using System;
+using System.IO;
+using System.Linq;
+using TormeVex;
+using TormeVex.Quotation;
+using WeltaRia.ProgrammingPoints;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.User;
+
+namespace ZALDETIA.UpdatePK.Tests
+{
+    public class EditItemSharedTests : IDisposable
+    {
+        private readonly string m_sFolder = Path.Combine(Path.GetTempPath(), "updatepk" + Guid.NewGuid().ToString("N"));
+
+        public void Dispose()
+        {
+            if (Directory.Exists(m_sFolder))
+                Directory.Delete(m_sFolder, true);
+        }
+
+        // The client's configuration from BraberenIP.config, with these settings.
+        private EditItemShared Editor(string settings)
+        {
+            Directory.CreateDirectory(m_sFolder);
+            File.WriteAllText(Path.Combine(m_sFolder, clsApplicationConfiguration.IPConfigFileName), "<config><settings " + settings + " /></config>");
+            var appObject = new clsApplicationObject { User = new clsUser(), AppConfig = new clsApplicationConfiguration(m_sFolder) };
+            return new EditItemShared(appObject, new ProgrammingPoints(), null);
+        }
+
+        private static clsLineItemMaster Line(int number, float quantity)
+        {
+            var line = new clsLineItemMaster(number) { Quantity = quantity };
+            line.LineItems.Add(new clsLineItem { Quantity = quantity * 2, Multiplier = 2, ConfiguratorType = ConfiguratorTypes.Standard });
+            return line;
+        }
+
+        private static clsQuotation Quote(params clsLineItemMaster[] lines)
+        {
+            var quote = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.Work };
+            quote.LineItemMasters.AddRange(lines);
+            return quote;
+        }
+
+        [Fact]
+        public void DeletingALine_RemovesItAndNumbersTheOthersFromOne()
+        {
+            clsQuotation quote = Quote(Line(1, 1), Line(2, 1), Line(3, 1));
+            clsLineItemMaster second = quote.LineItemMasters[1];
+
+            Editor("ResetNumberAfterDelete=\"true\"").DeleteItem(quote, second, null, 0, out EditItemSharedResults results);
+
+            Assert.DoesNotContain(second, quote.LineItemMasters);
+            Assert.Equal(new[] { 1, 2 }, quote.LineItemMasters.Select(line => line.Number));
+            Assert.Equal(new[] { second.LineItemMasterID }, results.DeletedLines);
+            Assert.True(results.QuoteSetDirty && results.DisplayQuote);
+        }
+
+        [Fact]
+        public void ALockedLineOrOneWithoutItsPK_IsNotDeleted_AndTheUserIsTold()
+        {
+            clsQuotation quote = Quote(Line(1, 1), Line(2, 1));
+            quote.LineItemMasters[0].IsLocked = true;
+            quote.LineItemMasters[1].MissingPK = true;
+            EditItemShared editor = Editor("");
+
+            foreach (clsLineItemMaster line in quote.LineItemMasters.ToList())
+            {
+                EditItemSharedResults results = null;
+                string message = MessageBoxCloser.Run(() => editor.DeleteItem(quote, line, null, 0, out results));
+
+                Assert.Equal("The line item master is locked.", message);
+                Assert.Empty(results.DeletedLines);
+            }
+            Assert.Equal(2, quote.LineItemMasters.Count);
+        }
+
+        [Fact]
+        public void ChangingALinesQuantity_GivesItsLineItemsTheirShare()
+        {
+            clsLineItemMaster line = Line(1, 2);
+            clsQuotation quote = Quote(line);
+
+            bool changed = Editor("").ChangeQuantityWithMaxCheck(quote, 3, line, null, false, 0, false, false, out EditItemSharedResults results);
+
+            Assert.True(changed);
+            Assert.Equal(3, line.Quantity);
+            Assert.Equal(6, line.LineItems[0].Quantity);
+            Assert.Equal(new[] { line.LineItemMasterID }, results.QuantityChangedLines);
+        }
+
+        [Fact]
+        public void AQuantityOfZeroOrALockedLinesChange_IsRefused()
+        {
+            clsLineItemMaster line = Line(1, 2);
+            clsLineItemMaster locked = Line(2, 2);
+            locked.IsLocked = true;
+            clsQuotation quote = Quote(line, locked);
+            EditItemShared editor = Editor("EnableLineItemZeroQtyCancel=\"false\"");
+
+            Assert.False(editor.ChangeQuantityWithMaxCheck(quote, 0, line, null, false, 0, true, false, out EditItemSharedResults zero));
+            Assert.False(editor.ChangeQuantityWithMaxCheck(quote, 5, locked, null, false, 0, true, false, out EditItemSharedResults lockedResults));
+
+            Assert.Equal(2, line.Quantity);
+            Assert.Equal(2, locked.Quantity);
+            Assert.False(zero.AnyChanges || lockedResults.AnyChanges);
+        }
+
+        [Fact]
+        public void NewLines_AreAddedOnceAtTheEndAndNumbered()
+        {
+            clsLineItemMaster existing = Line(1, 1);
+            clsQuotation quote = Quote(existing);
+            var newLines = new LineItemMasterList { Line(0, 1), existing, Line(0, 1) };
+
+            bool added = Editor("").AfterNewItems(quote, newLines, false, 0, -1, false, 0, out EditItemSharedResults results);
+
+            Assert.True(added);
+            Assert.Equal(new[] { existing, newLines[0], newLines[2] }, quote.LineItemMasters);
+            Assert.Equal(new[] { 1, 2, 3 }, quote.LineItemMasters.Select(line => line.Number));
+            Assert.Equal(new[] { newLines[0].LineItemMasterID, newLines[2].LineItemMasterID }, results.AddedLines);
+            Assert.Equal(newLines[2].LineItemMasterID, results.LineToSelect);
+        }
+
+        [Fact]
+        public void AnIncrementalInsert_TakesTheFirstFreeNumberBeforeTheSelectedLine()
+        {
+            clsQuotation quote = Quote(Line(3, 1), Line(6, 1), Line(7, 1));
+
+            Assert.True(EditItemShared.CanInsertIncrementalLine(quote, 0, out int first));
+            Assert.Equal(1, first);
+            Assert.True(EditItemShared.CanInsertIncrementalLine(quote, 1, out int between));
+            Assert.Equal(4, between);
+            Assert.False(EditItemShared.CanInsertIncrementalLine(quote, 2, out int none));
+            Assert.Equal(-1, none);
+        }
+    }
+}
