@@ -5,7 +5,7 @@ using TormeVex.Quotation;
 
 namespace ZALDETIA.UpdatePK
 {
-    /// <summary>The data-access and list calls EditItemShared makes that their types don't hold.</summary>
+    /// <summary>The data-access and list calls EditItemShared makes in a form their types don't hold: handed on to the server's data access and the list's own search.</summary>
     internal static class Extensions
     {
         public static clsLineItemMaster GetLineItemMaster(this List<clsLineItemMaster> lines, Guid lineItemMasterID)
@@ -20,10 +20,11 @@ namespace ZALDETIA.UpdatePK
             return remote != null ? remote.GetOrderTypes() : new List<OrderType>();
         }
 
-        /// <summary>The client's license of a module; 0 (none) lets the service line go without touch-time figures.</summary>
+        /// <summary>The client's license of a module, from the server's data access (0, none, without it: the service line then goes without touch-time figures).</summary>
         public static int GetLicenseIDForClient(this ZALDETIA.IDataAccess.IDataAccess dataAccess, Guid clientID, string module)
         {
-            return 0;
+            var remote = dataAccess as ZALDETIA.IDataAccess.ARemoteDataAccessSQL;
+            return remote != null ? remote.GetLicenseIDForClient(clientID, module) : 0;
         }
     }
 }

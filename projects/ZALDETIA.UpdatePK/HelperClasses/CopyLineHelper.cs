@@ -106,10 +106,19 @@ namespace ZALDETIA.HelperClasses
 
     public static class CancellationHelper
     {
-        /// <summary>Whether a canceled service line still has appointments scheduled: the quote's lines hold none here.</summary>
+        /// <summary>
+        /// Whether the quote still has appointments on the server after a service line was canceled; the canceled
+        /// service lines are listed.
+        /// </summary>
         public static bool CheckCanceledLinesForActiveAppointments(clsQuotation quote, CanceledStatus status, clsApplicationObject appObject, System.Collections.Generic.List<clsLineItemMaster> linesWithActiveAppointments, bool canceledServiceLine)
         {
-            return linesWithActiveAppointments.Count > 0;
+            if (status != CanceledStatus.Yes || !canceledServiceLine || appObject.RemoteDataAccessSQL == null)
+                return false;
+            var appointments = appObject.RemoteDataAccessSQL.GetAppointmentsForQuote(quote.QuotationID);
+            if (appointments == null || appointments.Count == 0)
+                return false;
+            linesWithActiveAppointments.AddRange(quote.LineItemMasters.FindAll(line => line.LineItems.Exists(item => item.Canceled == CanceledStatus.Canceled && item.ConfiguratorType == ConfiguratorTypes.ServiceOrder)));
+            return true;
         }
     }
 
