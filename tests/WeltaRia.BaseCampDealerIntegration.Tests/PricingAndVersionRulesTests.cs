@@ -12,7 +12,7 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
     {
         static clsLineItem Line(double dDealerExtended, double dCustomerExtended, double dList, double dQuantity)
         {
-            return new clsLineItem { DealerExtendedPrice = dDealerExtended, CustomerExtendedPrice = dCustomerExtended, ListPrice = dList, Quantity = dQuantity, DealerPrice = 1 };
+            return new clsLineItem { DealerExtendedPrice = dDealerExtended, CustomerExtendedPrice = dCustomerExtended, ListPrice = dList, Quantity = (float)dQuantity, DealerPrice = 1 };
         }
 
         [Fact]

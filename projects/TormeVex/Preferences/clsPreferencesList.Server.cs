@@ -15,7 +15,5 @@ namespace TormeVex.Preferences
         {
             ModelData.FromXml(this, xml);
         }
-
-        public int Count { get; set; }
     }
 }

@@ -30,7 +30,7 @@ namespace TormeVex.Quotation
         public string LINotes { get; set; } = string.Empty;
         public bool OverrideDealerPrice { get; set; }
         public bool OverrideDealerDiscount { get; set; }
-        public double Quantity { get; set; }
+        public float Quantity { get; set; }
         public List<LineItemWarranty> Warranties { get; } = new List<LineItemWarranty>();
 
         public List<clsLineItem> LineItems { get; set; } = new List<clsLineItem>();
