@@ -14,16 +14,16 @@ Partial Public Class GP25
     Private Sub CalcNumLites(ByVal oglass As Glass)
 
         Dim bIsCrossBarOnOutsideOfVertical As Boolean
-        Dim tempcrossbarstop As AGrillePattern.CompSettings
-        Dim ctemp() As AGrillePattern.CompSegment
-        Dim compcount As AGrillePattern.LiteCounts
+        Dim tempcrossbarstop As CompSettings
+        Dim ctemp() As CompSegment
+        Dim compcount As LiteCounts
         Dim numhigh As Integer
         Dim t As Integer
         Dim numwide As Integer
         Dim JoineryTypeAnswer As Question
         Dim HorizontalBarOptionsAnswer As Question
-        Dim oSegment As AGrillePattern.CompSegment
-        Dim crosssegsillarray() As AGrillePattern.CompSegment
+        Dim oSegment As CompSegment
+        Dim crosssegsillarray() As CompSegment
         Dim radlites As Integer
         Dim rectlites As Integer
 
@@ -48,7 +48,7 @@ Partial Public Class GP25
 
             ' The rectangle branch re-reads the answers and ignores numwide and numhigh, so the
             ' touch adjustment only affects diamonds.
-            If JoineryI.PatternType = AGrillePattern.PatternTypes.Rectangle Or JoineryI.PatternType = AGrillePattern.PatternTypes.Cross Or JoineryI.PatternType = PatternTypes.PrairieSDH Or JoineryI.PatternType = PatternTypes.PerimeterSDH Then
+            If JoineryI.PatternType = PatternTypes.Rectangle Or JoineryI.PatternType = PatternTypes.Cross Or JoineryI.PatternType = PatternTypes.PrairieSDH Or JoineryI.PatternType = PatternTypes.PerimeterSDH Then
                 If JoineryI.WideHighReference = WideHighReference.Daylight_Opening Then
                     t = CInt(oglass.Questions.Item("Number Wide").CurrentFloatValue * oglass.Questions.Item("Number High").CurrentFloatValue)
                 Else
@@ -59,7 +59,7 @@ Partial Public Class GP25
                 End If
                 rectlites = t
 
-            ElseIf JoineryI.PatternType = AGrillePattern.PatternTypes.Diamond Then
+            ElseIf JoineryI.PatternType = PatternTypes.Diamond Then
                 If (oglass.Questions.Item("Grille Division Type").CurrentStringValue = "None") Then
                     t = 1
                 Else
@@ -84,14 +84,14 @@ Partial Public Class GP25
                             Select Case HorizontalBarOptionsAnswer.CurrentAnswer.BackendName
                                 Case "Match Head"
                                     Select Case oSegment.Orientation
-                                        Case AGrillePattern.CSOrientation.Head
+                                        Case CSOrientation.Head
                                             If Not IsNothing(oSegment.RadSeg) Then
                                                 bIsCrossBarOnOutsideOfVertical = True
                                             End If
                                     End Select
                                 Case "Match Sill"
                                     Select Case oSegment.Orientation
-                                        Case AGrillePattern.CSOrientation.Sill
+                                        Case CSOrientation.Sill
                                             If Not IsNothing(oSegment.RadSeg) Then
                                                 bIsCrossBarOnOutsideOfVertical = True
                                             End If
@@ -445,7 +445,7 @@ Partial Public Class GP25
         If GetPatternJoineryType.WideHighReference = WideHighReference.DiamondNumberOfTouches Then
             ' Number of touches only has meaning for diamonds; other patterns fall back to
             ' Daylight_Opening.
-            If Not GetPatternJoineryType.PatternType = AGrillePattern.PatternTypes.Diamond Then
+            If Not GetPatternJoineryType.PatternType = PatternTypes.Diamond Then
                 GetPatternJoineryType.WideHighReference = WideHighReference.Daylight_Opening
             End If
         End If

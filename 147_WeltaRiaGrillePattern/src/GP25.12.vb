@@ -32,8 +32,8 @@ Partial Public Class GP25
                    ByVal oSpacerGlass As Glass, _
                    ByRef JoineryType As GP25.JoineryInfo) As GrilleBar
 
-           Dim returnGB As WeltaRia.Common.GrilleBar
-           Dim returnSurroundGB As WeltaRia.Common.GrilleBar
+           Dim returnGB As GrilleBar
+           Dim returnSurroundGB As GrilleBar
 
            ' -1 marks that there is no internal grille. Every later branch tests for a width
            ' greater than zero, so zero and negative settings behave the same way.
@@ -203,8 +203,8 @@ Partial Public Class GP25
                    ByVal oSpacerGlass As Glass, _
                    ByRef JoineryType As GP25.JoineryInfo) As GrilleBar
 
-           Dim returnGB As WeltaRia.Common.GrilleBar
-           Dim returnSurroundGB As WeltaRia.Common.GrilleBar
+           Dim returnGB As GrilleBar
+           Dim returnSurroundGB As GrilleBar
 
            Dim internalBarWidth As Single = -1
            If JoineryType.InternalGrilles.BarThickness > 0 Then
@@ -325,8 +325,8 @@ Partial Public Class GP25
            ByVal oSpacerGlass As Glass, _
            ByRef JoineryType As GP25.JoineryInfo) As GrilleBar
 
-           Dim returnGB As WeltaRia.Common.GrilleBar
-           Dim returnSurroundGB As WeltaRia.Common.GrilleBar
+           Dim returnGB As GrilleBar
+           Dim returnSurroundGB As GrilleBar
 
            'Internal
            If JoineryType.InternalGrilles.BarThickness > 0 Then
@@ -392,8 +392,8 @@ Partial Public Class GP25
                    ByVal oSpacerGlass As Glass, _
                    ByRef JoineryType As GP25.JoineryInfo) As GrilleBar
 
-           Dim returnGB As WeltaRia.Common.GrilleBar
-           Dim returnSurroundGB As WeltaRia.Common.GrilleBar
+           Dim returnGB As GrilleBar
+           Dim returnSurroundGB As GrilleBar
 
            'Internal
            If JoineryType.InternalGrilles.BarThickness > 0 Then
@@ -484,8 +484,8 @@ Partial Public Class GP25
                        ByVal oSpacerGlass As Glass, _
                        ByRef JoineryType As GP25.JoineryInfo) As GrilleBar
 
-           Dim returnGB As WeltaRia.Common.GrilleBar
-           Dim returnSurroundGB As WeltaRia.Common.GrilleBar
+           Dim returnGB As GrilleBar
+           Dim returnSurroundGB As GrilleBar
 
            'Internal
            If JoineryType.InternalGrilles.BarThickness > 0 Then
@@ -594,8 +594,8 @@ Partial Public Class GP25
                    ByVal oSpacerGlass As Glass, _
                    ByRef JoineryType As GP25.JoineryInfo) As GrilleBar
 
-           Dim returnGB As WeltaRia.Common.GrilleBar
-           Dim returnSurroundGB As WeltaRia.Common.GrilleBar
+           Dim returnGB As GrilleBar
+           Dim returnSurroundGB As GrilleBar
 
 
            'Internal
@@ -692,8 +692,8 @@ Partial Public Class GP25
            ByVal oSpacerGlass As Glass, _
            ByRef JoineryType As GP25.JoineryInfo) As GrilleBar
 
-           Dim returnGB As WeltaRia.Common.GrilleBar
-           Dim returnSurroundGB As WeltaRia.Common.GrilleBar
+           Dim returnGB As GrilleBar
+           Dim returnSurroundGB As GrilleBar
 
 
            'Internal
@@ -760,8 +760,8 @@ Partial Public Class GP25
            ByVal oSpacerGlass As Glass, _
            ByRef JoineryType As GP25.JoineryInfo) As GrilleBar
 
-           Dim returnGB As WeltaRia.Common.GrilleBar
-           Dim returnSurroundGB As WeltaRia.Common.GrilleBar
+           Dim returnGB As GrilleBar
+           Dim returnSurroundGB As GrilleBar
 
 
            'Internal

@@ -11,7 +11,7 @@ Partial Public Class GP25
 
 #End Region
 
-    Private Function PopulateBarThicknesses(ByVal oGlass As Glass, ByRef CurrentJoinery As JoineryInfo, ByVal Orientation As String, ByVal CountToPopulate As Integer, ByVal defaultBarThickness As Single, ByRef TotalBarThickness As Single) As Single()
+    Private Function PopulateBarThicknesses(ByVal oGlass As Glass, ByRef CurrentJoinery As JoineryInfo, ByVal Orientation As String, ByVal CountToPopulate As Integer, ByVal defaultBarThickness As Single, Optional ByRef TotalBarThickness As Single = 0) As Single()
         'Function initializes an Array of bar thicknesses...
         'This function assumes a square lite and all checkrails that are broken by a muntin or a bar beg are equal to thickness of the muntin and/or different bar type thickness
 

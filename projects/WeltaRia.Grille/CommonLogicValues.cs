@@ -31,5 +31,6 @@ namespace WeltaRia
         SkipValidationContinueLogic,
         ufPercentP,
         Normal,
+        Unlocked
     }
 }

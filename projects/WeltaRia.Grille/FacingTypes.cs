@@ -68,5 +68,7 @@ namespace WeltaRia
         LEFTHAND,
         RIGHTHAND,
         NotSupported,
+        OUTSIDE_FACING,
+        INSIDE_FACING
     }
 }

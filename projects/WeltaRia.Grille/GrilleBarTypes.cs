@@ -107,6 +107,14 @@ namespace WeltaRia
         lsoExistingMoulds,
         lsoHORIZONTAL,
         lsoMULLION,
-        Cross
+        Cross,
+        NoType,
+        gbstHorizontal,
+        gbstVertical,
+        gbstSloped,
+        glassline,
+        Straight,
+        SashOpeningLine,
+        Precedence_Bar
     }
 }

@@ -90,6 +90,10 @@ namespace WeltaRia
         RADIUSBARPLACEMENTOFFSET,
         RPO,
         dimSunburstHelpRectangleY,
-        dimSunburstOffsetHeight
+        dimSunburstOffsetHeight,
+        DaylightOpening,
+        RadiusBoxWidth,
+        FrameWidth,
+        RoughOpening
     }
 }

@@ -148,6 +148,14 @@ namespace WeltaRia
         SimpleString,
         MULTIPLECHOICERADIO,
         Vert_Division_With_Text,
-        Vert_Division_YN
+        Vert_Division_YN,
+        radiobutton,
+        RBL,
+        integernumber,
+        CBO,
+        NumericTextEntry,
+        floatingnumber,
+        TextEntry,
+        statictext
     }
 }

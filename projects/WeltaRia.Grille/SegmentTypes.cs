@@ -32,6 +32,8 @@ namespace WeltaRia
         knLineSegment = Line,
         lsoArcSegment = Radius,
         wpSegRadius = Radius,
-        Circular = Radius
+        Circular = Radius,
+        kLineSegmentType = Line,
+        kRadiusSegmentType = Radius
     }
 }

@@ -1,0 +1,56 @@
+Option Strict Off
+
+Imports WeltaRia
+Imports Xunit
+
+Public Class GP25Tests
+
+    ''' <summary>
+    ''' Diamond pattern 25 over a one-pane window of a window set, loaded through the class factory, its pane's counts
+    ''' and division answered as the wizard answers them, and laid out.
+    ''' </summary>
+    Private Shared Function LaidOutGP25(width As Single, height As Single, numberWide As String, numberHigh As String, division As String) As AGrillePattern
+        Dim pattern = RectanglePatternTests.LoadPattern("25", width, height)
+        pattern.window.ParentWindowset = New AWindowset
+        Dim pane = pattern.glass(0)
+        For Each answer In {"Number Wide=" & numberWide, "Number High=" & numberHigh, "Grille Division Type=" & division}
+            Dim question = pane.Questions(answer.Split("="c)(0))
+            Dim original = question.Clone()
+            question.SetCurrentAnswerAndAnsweredBy(question.Answers(answer.Split("="c)(1)))
+            pattern.QuestionChangeLogic(question, original)
+        Next
+        pattern.ApplyLayout()
+        Return pattern
+    End Function
+
+    ''' <summary>Each bar as its two ends, the lower-left first, to 1/1000.</summary>
+    Private Shared Function BarEnds(pattern As AGrillePattern) As IEnumerable(Of String)
+        Return pattern.GrilleBars.Cast(Of GrilleBar).Select(Function(bar) String.Join(" ", {Math.Round(bar.DrawStartX, 3) & "," & Math.Round(bar.DrawStartY, 3),
+                                                                                               Math.Round(bar.DrawEndX, 3) & "," & Math.Round(bar.DrawEndY, 3)}.OrderBy(Function(p) p))).OrderBy(Function(s) s)
+    End Function
+
+    <Fact>
+    Public Sub LaysItsDiamondsOutBetweenTheDivisionsOfEachPaneSize()
+        ' 2 wide by 1 high over 20 x 30: the diamonds' corners at the head and sill 0, 10 and 20 across.
+        Dim pattern = LaidOutGP25(20, 30, "2", "1", "Typical")
+        Assert.Equal("WeltaRia.GrillePattern.GP25", pattern.GetType().FullName)
+        Assert.Equal({"0,0 10,30", "0,30 10,0", "10,0 20,30", "10,30 20,0"}, BarEnds(pattern))
+        ' A diamond pattern of w by h counts 2wh + w + h lites.
+        Assert.Equal(7.0F, pattern.glass(0).Questions("Number of Lites").CurrentFloatValue)
+
+        ' 3 wide by 2 high over 36 x 48: equal daylights between bars of 3/4 (11.5 each), the side corners half way up.
+        pattern = LaidOutGP25(36, 48, "3", "2", "Typical")
+        Assert.Equal({"0,0 24.125,48", "0,24 11.875,0", "0,24 11.875,48", "0,48 24.125,0", "11.875,0 36,48", "11.875,48 36,0", "24.125,0 36,24", "24.125,48 36,24"}, BarEnds(pattern))
+        Assert.Equal(17.0F, pattern.glass(0).Questions("Number of Lites").CurrentFloatValue)
+        For Each bar As GrilleBar In pattern.GrilleBars
+            Assert.NotEmpty(bar.GrilleBarSegments)
+            Assert.Equal((bar.Positions.Count - 2) * 3, bar.TriangleIndices.Count)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub LaysNoBarsOverAPaneWhoseDivisionIsNone()
+        Assert.Empty(LaidOutGP25(36, 48, "3", "2", "None").GrilleBars)
+    End Sub
+
+End Class
