@@ -150,12 +150,12 @@ namespace WeltaRia
         Vert_Division_With_Text,
         Vert_Division_YN,
         radiobutton,
-        RBL,
-        integernumber,
+        RBL = radiobutton,
+        integernumber = radiobutton,
         CBO,
         NumericTextEntry,
-        floatingnumber,
+        floatingnumber = NumericTextEntry,
         TextEntry,
-        statictext
+        statictext = TextEntry
     }
 }

@@ -53,4 +53,26 @@ Public Class GP25Tests
         Assert.Empty(LaidOutGP25(36, 48, "3", "2", "None").GrilleBars)
     End Sub
 
+    <Fact>
+    Public Sub ShowsTheSpecifyPositionsEachSpecifyTypeAsksForAndFillsThem()
+        ' 3 wide by 2 high over 36 x 48: daylight openings ask for every lite's width and height, centerline
+        ' coordinates for every bar's, a hub's width for half the pattern's (one, its value not checked).
+        For Each specify In {New With {.Type = "Daylight Opening", .Vertical = {12.0F, 12, 12}, .Horizontal = {24.0F, 24}},
+                             New With {.Type = "CL Coordinates from OS Unit", .Vertical = {12.0F, 24}, .Horizontal = {24.0F}},
+                             New With {.Type = "Hub(s) Width", .Vertical = {Single.NaN}, .Horizontal = New Single() {}}}
+            Dim pattern = LaidOutGP25(36, 48, "3", "2", "Custom Specify")
+            Dim pane = pattern.glass(0)
+            Dim question = pane.Questions("Custom Specify Type")
+            Dim original = question.Clone()
+            question.SetCurrentAnswerAndAnsweredBy(question.Answers(specify.Type))
+            pattern.QuestionChangeLogic(question, original)
+
+            For Each orientation In {New With {.Name = "Vertical", .Values = specify.Vertical}, New With {.Name = "Horizontal", .Values = specify.Horizontal}}
+                Dim shown = pane.Questions.Cast(Of Question).Where(Function(q) q.Visible AndAlso q.BackendName.StartsWith(orientation.Name & " Specify "))
+                Assert.Equal(orientation.Values.Length, shown.Count())
+                If Not orientation.Values.Contains(Single.NaN) Then Assert.Equal(orientation.Values, shown.Select(Function(q) q.CurrentFloatValue))
+            Next
+        Next
+    End Sub
+
 End Class
