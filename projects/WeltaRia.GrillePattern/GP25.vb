@@ -52,18 +52,23 @@ Partial Public Class GP25
         Dim strCustomSpecifyType As String = ""
         If bSpecify Then strCustomSpecifyType = oGlass.Questions("Custom Specify Type").CurrentStringValue
 
+        ' The direction is asked where the joinery leaves it open to the daylight and centerline types; the other
+        ' types fix it by their name.
         Dim oDirection As Question = oGlass.Questions("Custom Specify Direction")
         If Not oDirection Is Nothing Then
             oDirection.Visible = False
-            If bSpecify Then
-                Select Case JoineryI.CustomSpecifyDirectionApplicable
-                    Case CustomSpecifyDirections.LeftToRight_BottomToTop_Only
-                        oDirection.SetCurrentAnswerAndAnsweredBy(oDirection.Answers("Left to Right, Bottom to Top"), AnsweredBy.SystemDefault)
-                    Case CustomSpecifyDirections.LeftToRight_TopToBottom_Only
-                        oDirection.SetCurrentAnswerAndAnsweredBy(oDirection.Answers("Left to Right, Top to Bottom"), AnsweredBy.SystemDefault)
-                    Case Else
-                        oDirection.Visible = True
-                End Select
+            Dim strDirection As String = "Left to Right, Bottom to Top"
+            Select Case strCustomSpecifyType
+                Case "Daylight Opening", "CL Coordinates from OS Unit (Continuous)", "CL Coordinates from OS Unit", "CL Coordinates from OS Glass (Baseline)", "CL Coordinates from OS Glass (Continuous)"
+                    If JoineryI.CustomSpecifyDirectionApplicable = CustomSpecifyDirections.LeftToRight_TopToBottom_Only Then strDirection = "Left to Right, Top to Bottom"
+                    If JoineryI.CustomSpecifyDirectionApplicable = CustomSpecifyDirections.All Then strDirection = ""
+                Case "Daylight Opening (Left to Right, Top to Bottom)"
+                    strDirection = "Left to Right, Top to Bottom"
+            End Select
+            If bSpecify AndAlso strDirection = "" Then
+                oDirection.Visible = True
+            ElseIf bSpecify Then
+                oDirection.SetCurrentAnswerAndAnsweredBy(oDirection.Answers(strDirection), AnsweredBy.SystemDefault)
             End If
         End If
 
