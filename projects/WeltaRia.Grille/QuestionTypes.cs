@@ -150,6 +150,14 @@ namespace WeltaRia
         Vert_Division_With_Text,
         Vert_Division_YN,
         Explicit,
-        Implicit
+        Implicit,
+        radiobutton,
+        RBL = radiobutton,
+        integernumber = radiobutton,
+        CBO,
+        NumericTextEntry,
+        floatingnumber = NumericTextEntry,
+        TextEntry,
+        statictext = TextEntry
     }
 }
