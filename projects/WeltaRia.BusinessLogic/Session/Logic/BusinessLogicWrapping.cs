@@ -1,0 +1,18 @@
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>
+    /// The wrapping questions' business logic of a configurator: the session hands it on to the
+    /// Q&amp;A logic that applies a wrapping answer.
+    /// </summary>
+    public class BusinessLogicWrapping
+    {
+        public BusinessLogicWrapping(ConfiguratorAppObject appObject, bool skipDBFieldUpdateCheck)
+        {
+            AppObject = appObject;
+            SkipDBFieldUpdateCheck = skipDBFieldUpdateCheck;
+        }
+
+        public ConfiguratorAppObject AppObject { get; private set; }
+        public bool SkipDBFieldUpdateCheck { get; private set; }
+    }
+}

@@ -1,0 +1,21 @@
+using ZALDETIA.User;
+
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>The customer pricing logic of a configuration session: the price each answer would give.</summary>
+    public class CustomerPricingBusinessLogic
+    {
+        public CustomerPricingBusinessLogic(ConfiguratorAppObject appObject)
+        {
+            AppObject = appObject;
+        }
+
+        public ConfiguratorAppObject AppObject { get; private set; }
+
+        /// <summary>Answers show the customer price they would give when customer pricing is on and the settings show its difference on answers.</summary>
+        public static bool IsPredictivePricingEnabled(clsUser user, ParadigmPlusAppConfig appConfig)
+        {
+            return BusinessLogicDEC.IsCustomerPricingEnabled(user, appConfig) && appConfig.ShowCustomerPriceDifferenceOnAnswers;
+        }
+    }
+}
