@@ -37,7 +37,7 @@ namespace WeltaRia.BusinessLogic
         /// </summary>
         public static bool DetermineIfUnitComplete(LimitationList limitations, CurrentConfiguratorState state, AWindowGroup windowGroup)
         {
-            if (state != CurrentConfiguratorState.DEC || windowGroup == null)
+            if (state != CurrentConfiguratorState.DEC)
             {
                 return false;
             }
