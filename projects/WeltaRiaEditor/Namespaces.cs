@@ -20,3 +20,23 @@ namespace WeltaRia.BusinessLogic.Participants
 }
 namespace ZALDETIA.PKTools.DBInterface { }
 namespace ZALDETIA.PKTools.DBInterface.RecordsV2 { }
+// Namespaces that 274's lock classes and IEditorDataAccess import and that no built project
+// declares: the types those files take from them are written in the namespaces their callers name.
+namespace WeltaRiaEditor.UIBusinessLogic { }
+namespace TormeVex.CommonExceptions { }
+namespace TormeVex.MarketingTexts { }
+namespace TormeVex.NFRC { }
+namespace WeltaRia.Discounts { }
+namespace WeltaRia.QuestionAnswerLogic.ManualMullMappings { }
+namespace WeltaRia.QuestionAnswerLogic.ProductListQuestionMapping { }
+namespace WeltaRia.QuestionAnswerLogic.StandardSizeRecommendation { }
+namespace WeltaRiaEditor.ClientDiscounts { }
+namespace WeltaRiaEditor.ImportStepSets { }
+namespace WeltaRiaEditor.Templates { }
+namespace ZALDETIA.PricingBom { }
+namespace ZALDETIA.Touchquote.Edit.Core.Models { }
+namespace ZALDETIA.ClientDiscounts { }
+namespace WeltaRiaNet.EntryDoors.DoorEdml { }
+namespace WeltaRiaNet.EntryDoors.EDMLData.DoorEdml { }
+namespace WeltaRiaNet.Grilles { }
+namespace WeltaRiaNet.Looks { }

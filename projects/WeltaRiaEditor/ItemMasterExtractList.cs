@@ -1,0 +1,10 @@
+using System.Collections.Generic;
+using WeltaRia.Data;
+
+namespace WeltaRiaEditor
+{
+    /// <summary>The item master extracts of one item group (273's ItemGroupExtract).</summary>
+    public class ItemMasterExtractList : List<ItemMasterExtract>
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace WeltaRiaEditor.ProductLists
+{
+    /// <summary>A product list, as IEditorDataAccess loads and saves it.</summary>
+    public class ProductList
+    {
+    }
+}
