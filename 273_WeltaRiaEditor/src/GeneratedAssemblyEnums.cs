@@ -20,6 +20,8 @@ namespace WeltaRiaEditor
         NotSpecified,
         StringValue,
         NumericValue,
+        String,
+        Number,
     }
     
     /// <summary>
@@ -39,6 +41,7 @@ namespace WeltaRiaEditor
         CatalogListPrice,
         Discount,
         Promotion,
+        CalculationList,
     }
     
     public enum PriceModProperties {
@@ -67,6 +70,7 @@ namespace WeltaRiaEditor
         PerWoodPanel,
         PerWindowset,
         PerSash,
+        None,
     }
     
     public enum PricingLookupQuestionTypes {
@@ -88,6 +92,9 @@ namespace WeltaRiaEditor
         Attribute,
         AttributeNoPrice,
         DimensionAttribute,
+        PricingAttribute,
+        PricingDimension,
+        PricingNonDimension,
     }
     
     public enum PricingVariableDimensions {
@@ -297,6 +304,9 @@ namespace WeltaRiaEditor
         FreeTextAnswerQuestion,
         FreeTextValueQuestion,
         ValueQuestion,
+        Float,
+        String,
+        AnswerID,
     }
     
     public enum QuestionExtraFieldType {
@@ -332,6 +342,7 @@ namespace WeltaRiaEditor
         MultiChoice,
         Numeric,
         NumericWithConversion,
+        NotUsed,
     }
     
     public enum QuickCodeTypes {
@@ -420,6 +431,13 @@ namespace WeltaRiaEditor
         GrillePatternQA,
         LayoutQA,
         LookRow,
+        FileName,
+        ProductConfiguraion,
+        WorkElement,
+        SubUnitTypeName,
+        QuestionLabel,
+        GridGroup,
+        Product,
     }
     
     /// <summary>
@@ -458,6 +476,16 @@ namespace WeltaRiaEditor
         WindowGroupHeight,
         WindowSetTemplate,
         CustomCalculation,
+        VariableTypes,
+        Attribute,
+        ChildLookup,
+        Parametric,
+        Comparison,
+        NotSelected,
+        Mull,
+        MullPosition,
+        MullTreatment,
+        Unknown,
     }
     
     public enum RuleLookupQuestionSource {
@@ -472,6 +500,12 @@ namespace WeltaRiaEditor
         Dimension,
         Attribute,
         Range,
+        AttributeRule,
+        NotSelected,
+        NonDimensional,
+        Dimensional,
+        DimensionRule,
+        ConditionalRule,
     }
     
     public enum RuleLookupUseTypes {
@@ -484,6 +518,17 @@ namespace WeltaRiaEditor
         DrawingParameterValues,
         Pricing,
         BillOfMaterials,
+        PriceMod,
+        Grille,
+        LandscapeWidth,
+        LandscapeHeight,
+        SubUnit,
+        DrawingParameter,
+        ModelingRule,
+        NotSelected,
+        Price,
+        BOM,
+        Accessory,
     }
     
     /// <summary>
@@ -518,6 +563,46 @@ namespace WeltaRiaEditor
         RunCustAction,
         SetDefaultAnswer,
         ConditionTargetFilter,
+        QAMakeDefault,
+        QABOMHide,
+        QABOMEnable,
+        QABOMNewValue,
+        QABOMAdd,
+        QABOMSubtract,
+        QABOMMultiply,
+        QABOMDivide,
+        QABOMAppend,
+        QABOMPreface,
+        QAMakeDefaultQuestion,
+        PricingSet,
+        PricingSumIncrease,
+        PricingSumDecrease,
+        PricingMultiply,
+        PricingDivide,
+        PricingQuantitySet,
+        PricingQuantityIncrease,
+        PricingQuantityDecrease,
+        PricingQuantityMultiply,
+        PricingQuantityDivide,
+        PricingItemNumberSet,
+        PricingExecuteCustomCode,
+        QACompute,
+        QAConvert,
+        QABOMSet,
+        QAMakeDefaultAndShowLock,
+        QAShow,
+        QAHide,
+        QAUnlock,
+        QALock,
+        QAShowAndUnlock,
+        QAShowAndLock,
+        QAExecuteCutomCode,
+        DrawingParameterSet,
+        DrawingParameterIncrease,
+        DrawingParameterMultiply,
+        DrawingParameterDecrease,
+        DrawingParameterDivide,
+        QANFRCAppendLookup,
     }
     
     /// <summary>
@@ -533,6 +618,8 @@ namespace WeltaRiaEditor
         Radius,
         Polygon,
         PolygonNotRectangle,
+        None = NotSpecified,
+        Polygonal = PolygonNotRectangle,
     }
     
     public enum SimpleRuleQuestionTypes {
@@ -558,6 +645,21 @@ namespace WeltaRiaEditor
         DataItemQuestion,
         InvalidSimpleRuleQuestion,
         SystemValueQuestion,
+        Window,
+        Wrapping,
+        Layout,
+        GrilleAppValue,
+        GrillePatternValue,
+        NotSelected,
+        GrilleQuestion,
+        GrilleQuestionDefaultGrillePattern,
+        Mull,
+        MullQuestion,
+        None,
+        NFRC,
+        Width,
+        Height,
+        Extension,
     }
     
     /// <summary>
@@ -630,6 +732,88 @@ namespace WeltaRiaEditor
         GlassApplicationLimitation,
         GrilleApplicationLimitation,
         WindowApplicationLimitation,
+        WindowQuestionVisibility,
+        WrappingQuestionVisibility,
+        GrilleQuestionVisibility,
+        WindowQuestionDefault,
+        WrappingQuestionDefault,
+        GrilleQuestionDefault,
+        WindowQuestionDefaultGrilleApplication,
+        GrilleQuestionDefaultGrilleApplication,
+        GrilleVisibility,
+        DrawingParameter,
+        DetailDrawingAssignment,
+        DynamicPricingLookupValue,
+        ProductFamily,
+        DrawingParametric,
+        EntryDoorPricing,
+        EntryDoorGlassLocation,
+        WindowQuestionValue,
+        WrappingQuestionValue,
+        GrilleQuestionValue,
+        QuestionSetStep,
+        ReentryValidation,
+        QuestionAnswerDropDown,
+        QuestionAnswerDropDownImages,
+        QuestionAnswerDropDownDescriptions,
+        QuestionAnswerDropDownFullDescriptions,
+        LimitationRule,
+        LimitationRuleInt,
+        LimitationRuleDouble,
+        PurchaseOrderComment,
+        AttributesRightGrid,
+        AttributesWeightGrid,
+        AttributesLeftGrid,
+        AttributesTopGrid,
+        AttributesBottomGrid,
+        AttributesCenterGrid,
+        PricingCustomRules,
+        PricingFrameAddonMatrix,
+        PricingGlassLiteAddonMatrix,
+        PricingOptionAddon,
+        PricingPrebuiltAddon,
+        PricingPrebuiltSashAddon,
+        PricingSashAddonMatrix,
+        DrawingCallouts,
+        DrawingQuestionLists,
+        DrawingQuestions,
+        DrawingTextSubstitutions,
+        DrawingWindowNotes,
+        ProductQuestionAssignments,
+        ProductDropdownAssignments,
+        ProductDrawingSettingsAssignments,
+        ProductPricingSettingsAssignments,
+        UnitQuestionFilters,
+        GrilleQuestionFilters,
+        SashQuestionFilters,
+        FrameQuestionFilters,
+        GlassQuestionFilters,
+        ScreenQuestionFilters,
+        HardwareQuestionFilters,
+        MullQuestionFilters,
+        WrapQuestionFilters,
+        AccessoryQuestionFilters,
+        UnitQuestionDefaults,
+        GrilleQuestionDefaults,
+        SashQuestionDefaults,
+        FrameQuestionDefaults,
+        GlassQuestionDefaults,
+        ScreenQuestionDefaults,
+        HardwareQuestionDefaults,
+        MullQuestionDefaults,
+        WrapQuestionDefaults,
+        AccessoryQuestionDefaults,
+        BOMSpecificMatCommonRule,
+        BOMCutMaterialRule,
+        BOMLabourRule,
+        BOMLocationRule,
+        BOMPartQuantityRule,
+        BOMPartTextRule,
+        BOMTimeEstimatePartRule,
+        BOMTimeEstimateRoutingRule,
+        BOMLaborBulkRule,
+        BOMTimeEstimateAllocationRule,
+        DrawingPresetGrilles,
     }
     
     /// <summary>
@@ -682,6 +866,8 @@ namespace WeltaRiaEditor
         WindowsetWidth,
         WindowsetHeight,
         SumCatalogListPriceMods,
+        PriceMod,
+        SumCatalogList,
     }
     
     /// <summary>
@@ -729,6 +915,11 @@ namespace WeltaRiaEditor
         RightCenter,
         Center,
         Top,
+        OnlyWindow,
+        LeftFrame,
+        RightFrame,
+        Left,
+        Right,
     }
     
     /// <summary>
@@ -772,6 +963,10 @@ namespace WeltaRiaEditor
         BaseProductType,
         SubUnitType,
         SeriesFamily,
+        VariableTypes,
+        WallType,
+        Frame,
+        SubUnit,
     }
     
     /// <summary>

@@ -1512,7 +1512,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore {
             }
         }
 
-        public void SaveBrandHistoryEntry(ChangeControlActions action, WeltaRiaEditor.Controls.Brands.AddEditBrandSaveData updatedBrand, int quotesTiedToBrand) {
+        public void SaveBrandHistoryEntry(ChangeControlActions action, WeltaRiaEditor.AddEditBrandSaveData updatedBrand, int quotesTiedToBrand) {
             //this should ALWAYS be save at the alter level.  
             string quotesText = quotesTiedToBrand < 0 ? "Undetermined" : quotesTiedToBrand.ToString();
             string sDetails = string.Format("Brand ID: {0}; Brand Backend Name: {1}; Brand Display Name: {2}; ", updatedBrand.BrandID, updatedBrand.BackendName, updatedBrand.DisplayName) +

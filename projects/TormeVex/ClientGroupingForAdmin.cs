@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex
 {
-    public class ClientGroupingForAdmin
+    public partial class ClientGroupingForAdmin
     {
         public List<Guid> ClientIDs { get; set; } = new List<Guid>();
 

@@ -1,7 +1,7 @@
 namespace CommonLibraryResources
 {
     /// <summary>The shared library's texts.</summary>
-    public static class Strings
+    public static partial class Strings
     {
         public static string NotFoundUser
         {

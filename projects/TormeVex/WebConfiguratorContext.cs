@@ -13,5 +13,7 @@ namespace TormeVex
         Vendo,
         WebDealerEntry,
         None,
+        WebQuoting,
+        ProductSelection,
     }
 }

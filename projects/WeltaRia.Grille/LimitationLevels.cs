@@ -8,6 +8,7 @@ namespace WeltaRia
         Hard,
         Required,
         AutoFix,
-        Error
+        Error,
+        SoftWarning,
     }
 }

@@ -12,5 +12,7 @@ namespace WeltaRia
         None,
         WindowSet,
         Configurator,
+        Unit,
+        Configuration,
     }
 }

@@ -4,5 +4,6 @@ namespace WeltaRiaEditor
     public class BOMAssembly
     {
         public int ID { get; set; }
+        public string Name { get; set; }
     }
 }

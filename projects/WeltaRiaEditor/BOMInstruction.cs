@@ -4,5 +4,6 @@ namespace WeltaRiaEditor
     public class BOMInstruction
     {
         public int ID { get; set; }
+        public string Name { get; set; }
     }
 }

@@ -4,5 +4,6 @@ namespace WeltaRiaEditor
     public class BOMPart
     {
         public int ID { get; set; }
+        public string Name { get; set; }
     }
 }

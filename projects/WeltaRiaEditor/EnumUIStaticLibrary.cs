@@ -1,7 +1,7 @@
 using System;
 using System.Resources;
 
-namespace WeltaRiaEditor
+namespace TormeVex
 {
     /// <summary>The display names of enum values, read from a string resource named "Type_Value".</summary>
     public static class EnumUIStaticLibrary

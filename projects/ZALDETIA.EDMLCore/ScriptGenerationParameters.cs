@@ -1,10 +1,13 @@
 namespace WeltaRia
 {
-    /// <summary>The PK version's script generation choices that the EDML models read.</summary>
+    /// <summary>The PK version's script generation choices that the EDML models and the rule checks (277) read.</summary>
     public class ScriptGenerationParameters
     {
         public bool ValidVersionForEDMLScriptReduction { get; set; }
         public bool ValidVersionForEDMLScriptReductionV2 { get; set; }
         public bool ValidVersionForModelGetChildModelsFunction { get; set; }
+        public bool ValidVersionForStepsRules { get; set; }
+        public bool ValidVersionForAnswerDisplayPropertyOverrides { get; set; }
+        public System.Version StandardPKVersion { get; set; }
     }
 }

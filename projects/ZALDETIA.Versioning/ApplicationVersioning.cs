@@ -8,7 +8,7 @@ namespace ZALDETIA.Versioning
 	/// The versions this client runs, read from the version files in its folder, and the service
 	/// versions the server hands back from InitializeVersioning, which it checks calls against.
 	/// </summary>
-	public static class ApplicationVersioning
+	public static partial class ApplicationVersioning
 	{
 		private static Dictionary<string, int> m_ServiceVersions = new Dictionary<string, int>();
 
