@@ -5,7 +5,7 @@ using System.Linq;
 namespace TormeVex
 {
     /// <summary>SQL text and connection string helpers.</summary>
-    public static class SQLHelper
+    public static partial class SQLHelper
     {
         /// <summary>The text without single quotes, to stand inside a SQL string literal.</summary>
         public static string MakeSQLStatementSafeNoQuotes(string Text)

@@ -3,6 +3,7 @@ namespace TormeVex.ProductGroups
     /// <summary>The kind of a product group; only Normal groups have dates and decide visibility.</summary>
     public enum ProductGroupTypes
     {
-        Normal = 0
+        Normal = 0,
+        DateRange,
     }
 }

@@ -1,0 +1,18 @@
+using Xunit;
+
+namespace WeltaRiaEditor.ProductGroups.Tests
+{
+    public class GlobalChangesSeriesTests
+    {
+        [Fact]
+        public void ASeriesListWithoutWindowSetsLosesItsOldProductGroupBlock()
+        {
+            string xml = "<GlobalChangesSeries><SeriesList><Series><Name>S1</Name></Series></SeriesList>"
+                + "<ProductGroupWSIDS><WSID><ID>4</ID></WSID></ProductGroupWSIDS></GlobalChangesSeries>";
+
+            string updated = new ProductGroupHelper().UpdateGlobalChangesSeriesXML(xml, null);
+
+            Assert.Equal("<GlobalChangesSeries><SeriesList><Series><Name>S1</Name></Series></SeriesList></GlobalChangesSeries>\n", updated);
+        }
+    }
+}
