@@ -10,5 +10,9 @@ namespace WeltaRia
         ManualDrawing,
         NeutralPost,
         None,
+        WindowSet,
+        Configurator,
+        Unit,
+        Configuration,
     }
 }
