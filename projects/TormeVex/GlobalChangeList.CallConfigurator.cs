@@ -1,7 +1,7 @@
 namespace TormeVex
 {
     /// <summary>The answers a global change applies to the lines of a quote.</summary>
-    public class GlobalChangeList
+    public partial class GlobalChangeList
     {
         public string GetSerialization()
         {

@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>The configuration changes a user made in the configurator, kept for the next session.</summary>
-    public class UserConfigurationChangeManager
+    public partial class UserConfigurationChangeManager
     {
         public string GetSerialization()
         {

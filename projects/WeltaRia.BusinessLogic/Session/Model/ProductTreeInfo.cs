@@ -1,0 +1,32 @@
+using System.Collections;
+using WeltaRia.Data;
+
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>The product tree a session offers for product selection, and how it was made.</summary>
+    public class ProductTreeInfo
+    {
+        /// <summary>The tree's top nodes (<see cref="TreeNode"/>).</summary>
+        public ArrayList ProductTree { get; private set; }
+        public bool RestrictToWindowsets { get; private set; }
+        public bool DecMode { get; private set; }
+        public MullingSiteList SelectedMullingSites { get; private set; }
+
+        public static ProductTreeInfo CreateForMainConfiguratorDecMode(ICollection productTree, bool restrictToWindowsets)
+        {
+            return new ProductTreeInfo { ProductTree = new ArrayList(productTree), RestrictToWindowsets = restrictToWindowsets, DecMode = true };
+        }
+
+        /// <summary>The main configurator's tree for a unit configured on its own: the nodes of its brand only.</summary>
+        public static ProductTreeInfo CopyDecModeForUnitConfigurator(ProductTreeInfo fullProductTree, int brandID)
+        {
+            var nodes = new ArrayList();
+            foreach (TreeNode node in fullProductTree.ProductTree)
+            {
+                if (node.BrandID == brandID)
+                    nodes.Add(node);
+            }
+            return new ProductTreeInfo { ProductTree = nodes, RestrictToWindowsets = fullProductTree.RestrictToWindowsets, DecMode = true };
+        }
+    }
+}

@@ -1,0 +1,103 @@
+using System.Collections.Generic;
+using System.Linq;
+
+namespace WeltaRia
+{
+    /// <summary>The workflows whose configuration changes are tracked.</summary>
+    public enum UserConfigurationChangeWorkflows
+    {
+        None,
+        ChangeWorkflow,
+        ChangeWorkflowPart2,
+        MullConfiguration,
+        GlobalChanges,
+    }
+
+    /// <summary>A change the user made to a question's answer, suggested again to a later workflow.</summary>
+    public class UserConfigurationChange
+    {
+        public UserConfigurationChangeWorkflows Workflow { get; set; }
+        public int BrandID { get; set; }
+        public string Question { get; set; }
+        public string Answer { get; set; }
+    }
+
+    /// <summary>The changes a manager keeps, as the manager's text holds them.</summary>
+    public class UserConfigurationChangeList : List<UserConfigurationChange>
+    {
+        public string GetSerialization()
+        {
+            return TormeVex.ModelData.ToXml(this);
+        }
+
+        public void LoadSerialization(string serialization)
+        {
+            TormeVex.ModelData.FromXml(this, serialization);
+        }
+    }
+
+    public partial class UserConfigurationChangeManager
+    {
+        /// <summary>The changes each workflow kept (serialized with the manager).</summary>
+        public UserConfigurationChangeList SuggestedChanges { get; set; } = new UserConfigurationChangeList();
+
+        /// <summary>The workflow being tracked, or None when nothing is.</summary>
+        public UserConfigurationChangeWorkflows TrackedWorkflow { get; set; }
+        public bool Paused { get; set; }
+
+        public void StartTracking(UserConfigurationChangeWorkflows workflow = UserConfigurationChangeWorkflows.ChangeWorkflow)
+        {
+            TrackedWorkflow = workflow;
+            Paused = false;
+        }
+
+        public void PauseTracking()
+        {
+            Paused = TrackedWorkflow != UserConfigurationChangeWorkflows.None;
+        }
+
+        /// <summary>Whether tracking is paused, which a workflow that paused it (such as a mull) checks before it resumes.</summary>
+        public bool TrackingIsPaused(UserConfigurationChangeWorkflows workflow)
+        {
+            return Paused;
+        }
+
+        public void ResumeTracking(UserConfigurationChangeWorkflows workflow)
+        {
+            TrackedWorkflow = workflow;
+            Paused = false;
+        }
+
+        /// <summary>Stops tracking; the workflow's changes kept so far stay.</summary>
+        public void CancelTracking(UserConfigurationChangeWorkflows workflow = UserConfigurationChangeWorkflows.None)
+        {
+            if (workflow == UserConfigurationChangeWorkflows.None || workflow == TrackedWorkflow)
+            {
+                TrackedWorkflow = UserConfigurationChangeWorkflows.None;
+                Paused = false;
+            }
+        }
+
+        /// <summary>Drops the changes a workflow kept.</summary>
+        public void ClearTracking(UserConfigurationChangeWorkflows workflow)
+        {
+            SuggestedChanges.RemoveAll(c => c.Workflow == workflow);
+        }
+
+        /// <summary>Ends tracking of the workflow (the one tracked when none is named).</summary>
+        public void FinishAndProcessTracking(UserConfigurationChangeWorkflows workflow = UserConfigurationChangeWorkflows.None)
+        {
+            CancelTracking(workflow);
+        }
+
+        public bool HasSuggestedChanges(UserConfigurationChangeWorkflows workflow)
+        {
+            return SuggestedChanges.Any(c => c.Workflow == workflow);
+        }
+
+        public List<UserConfigurationChange> GetSuggestedChanges(UserConfigurationChangeWorkflows workflow)
+        {
+            return SuggestedChanges.Where(c => c.Workflow == workflow).ToList();
+        }
+    }
+}
