@@ -8,5 +8,6 @@ namespace TormeVex
         Metric = 2,
         ImperialVeronaType = 3,
         United_States_Inches,
+        English,
     }
 }

@@ -13,5 +13,6 @@ namespace TormeVex
         None,
         ST_NO_STOP,
         DON_T_STOP,
+        FinishingStop,
     }
 }

@@ -13,5 +13,8 @@ namespace TormeVex
         Vendo,
         WebDealerEntry,
         None,
+        Touch,
+        TouchBraberenNomenclatureWebInterface,
+        WebConfigurator,
     }
 }

@@ -7,7 +7,7 @@ namespace WeltaRia.BusinessLogic
     /// A question as the configurator shows it. A question that differs between the selected units
     /// holds one breakout question a unit in SubQuestions; each breakout knows its position there.
     /// </summary>
-    public class QuestionInformation
+    public partial class QuestionInformation
     {
         public string QuestionText { get; set; }
         public QuestionClass QuestionClass { get; set; }

@@ -4,5 +4,7 @@ namespace WeltaRia.Data
     public enum NomenclatureRoles
     {
         Catalog,
+        BuildFromAssessment,
+        Parent,
     }
 }

@@ -5,6 +5,7 @@ namespace WeltaRia.Data
     {
         Normal,
         RetailGroup,
-        WindowSet
+        WindowSet,
+        Category,
     }
 }

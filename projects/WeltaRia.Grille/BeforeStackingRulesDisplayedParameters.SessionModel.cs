@@ -15,5 +15,11 @@ namespace WeltaRia
         /// <summary>The window set it stacks beside, whose stacking points are offered.</summary>
         public AWindowset LowerWindowset { get; set; }
         public StackingRulesMode Mode { get; set; }
+
+        /// <summary>How the new window set is stacked.</summary>
+        public StackingTypes StackingType
+        {
+            get { return NewWindowSet == null ? StackingTypes.NotSet : NewWindowSet.StackingType; }
+        }
     }
 }

@@ -5,5 +5,6 @@ namespace WeltaRia
     {
         Standard,
         Other,
+        NumberWide,
     }
 }

@@ -8,6 +8,8 @@ namespace WeltaRia
         Hard,
         Required,
         AutoFix,
-        Error
+        Error,
+        DataMessage,
+        Informational,
     }
 }

@@ -10,5 +10,7 @@ namespace WeltaRia
         ManualDrawing,
         NeutralPost,
         None,
+        InformationalMessage,
+        UserRestriction,
     }
 }

@@ -150,6 +150,10 @@ namespace WeltaRia
         Vert_Division_With_Text,
         Vert_Division_YN,
         Explicit,
-        Implicit
+        Implicit,
+        Comment,
+        Hardcoded,
+        Multichoice,
+        Textbox,
     }
 }

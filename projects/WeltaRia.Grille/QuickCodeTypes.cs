@@ -12,6 +12,7 @@ namespace WeltaRia
         WindowSetStandards1,
         WindowSetStandards2,
         QuickCode,
-        FullyConfigured1
+        FullyConfigured1,
+        MyPreset,
     }
 }

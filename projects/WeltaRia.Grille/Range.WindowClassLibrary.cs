@@ -12,6 +12,7 @@ namespace WeltaRia
         OneWide,
         MatchLowerUnit,
         Custom,
+        CustomAlignment,
     }
 
     public class GridPositionList : System.Collections.Generic.List<GridPosition>

@@ -8,6 +8,7 @@ namespace WeltaRia
         ParadigmWindow,
         ParadigmDefaults,
         Catalog,
-        Wrap
+        Wrap,
+        WindowSet,
     }
 }

@@ -4,5 +4,7 @@ namespace TormeVex.Quotation
     {
         Test,
 
+        Approved,
+        None,
     }
 }

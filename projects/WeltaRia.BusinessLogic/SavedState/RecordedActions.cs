@@ -21,5 +21,6 @@ namespace WeltaRia.BusinessLogic.SavedState
         TryInitiateSessionFromWindowSetID,
         ApplyNewProductListTile,
         ConvertFavoriteToWindowGroup,
+        NotSet,
     }
 }
