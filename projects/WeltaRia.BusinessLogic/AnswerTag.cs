@@ -5,7 +5,7 @@ namespace WeltaRia.BusinessLogic
     /// <summary>
     /// An answer as the configurator offers it for a question.
     /// </summary>
-    public class AnswerTag
+    public partial class AnswerTag
     {
         private readonly Answer _answer;
 

@@ -21,6 +21,13 @@ namespace WeltaRia
             get { return mullWindowGroups; }
         }
 
+        /// <summary>The group's text with its brand's PK version, without regrouping its mulls.</summary>
+        public WindowGroupCloneSnapshot GetSnapshotForClone()
+        {
+            return new WindowGroupCloneSnapshot(GetSerialization(false, false, DataAccess.PKVersion, new WebServicesCommon.PKSerializationParams()),
+                DataAccess.CurrentBrandID);
+        }
+
         public int WindowCount()
         {
             return GetAllWindows().Count;
