@@ -154,6 +154,5 @@ namespace WeltaRia
         Comment,
         Hardcoded,
         Multichoice,
-        Textbox,
     }
 }

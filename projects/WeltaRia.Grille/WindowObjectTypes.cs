@@ -8,7 +8,6 @@ namespace WeltaRia
         ParadigmWindow,
         ParadigmDefaults,
         Catalog,
-        Wrap,
-        WindowSet,
+        Wrap
     }
 }
