@@ -35,6 +35,5 @@ namespace TormeVex.CallOldParadigm { }
 namespace WeltaRia.AutoloaderApp.AutoLoaderClass { }
 namespace WeltaRia.ApplicationObject { }
 namespace WeltaRia.ApplicationConfiguration { }
-namespace TormeVex.PerformanceData.AddPerformanceDataStatic { }
 namespace WeltaRia.APricingOutputData { }
 namespace WeltaRia.ApplicationPrefs { }

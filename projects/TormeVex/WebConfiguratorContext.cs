@@ -15,5 +15,8 @@ namespace TormeVex
         None,
         WebQuoting,
         ProductSelection,
+        Touch,
+        TouchBraberenNomenclatureWebInterface,
+        WebConfigurator,
     }
 }

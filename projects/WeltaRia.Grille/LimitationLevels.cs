@@ -10,5 +10,7 @@ namespace WeltaRia
         AutoFix,
         Error,
         SoftWarning,
+        DataMessage,
+        Informational,
     }
 }

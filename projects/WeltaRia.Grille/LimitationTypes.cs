@@ -14,5 +14,7 @@ namespace WeltaRia
         Configurator,
         Unit,
         Configuration,
+        InformationalMessage,
+        UserRestriction,
     }
 }

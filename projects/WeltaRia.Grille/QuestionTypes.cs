@@ -158,6 +158,9 @@ namespace WeltaRia
         NumericTextEntry,
         floatingnumber = NumericTextEntry,
         TextEntry,
-        statictext = TextEntry
+        statictext = TextEntry,
+        Comment,
+        Hardcoded,
+        Multichoice,
     }
 }

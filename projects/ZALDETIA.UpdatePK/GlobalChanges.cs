@@ -3,6 +3,7 @@ using System.Linq;
 using System.Windows.Forms;
 using TormeVex.Preferences;
 using TormeVex.Quotation;
+using WeltaRia;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.ApplicationObject;
 
@@ -34,7 +35,7 @@ namespace ZALDETIA.GlobalChanges
         /// Asks whether the suggested answers go to the candidate lines; those the user agrees to take them as their preferences
         /// (the configurator applies them when it next opens the line).
         /// </summary>
-        public void GlobalChangesAfterEditWorkflowForNonAssessment(clsLineItemMaster line, clsPreferencesList changes, Form owner, out List<clsLineItemMaster> changedLines,
+        public void GlobalChangesAfterEditWorkflowForNonAssessment(clsLineItemMaster line, List<UserConfigurationChange> changes, Form owner, out List<clsLineItemMaster> changedLines,
             float customerDiscount, bool keepPrices, bool keepCustomerPrices)
         {
             changedLines = new List<clsLineItemMaster>();
@@ -45,9 +46,9 @@ namespace ZALDETIA.GlobalChanges
                 return;
             if (m_oQuote.ConfiguratorPreferences == null)
                 m_oQuote.ConfiguratorPreferences = new clsPreferencesList();
-            foreach (clsPreferences change in changes)
+            foreach (clsPreferences change in changes.Select(c => c.ToPreference()))
             {
-                m_oQuote.ConfiguratorPreferences.RemoveAll(old => old.BrandID == change.BrandID && old.GroupName == change.GroupName && old.Name == change.Name);
+                m_oQuote.ConfiguratorPreferences.RemoveAll(old => old.BrandID == change.BrandID && old.Name == change.Name);
                 m_oQuote.ConfiguratorPreferences.Add(change);
             }
             changedLines.AddRange(candidates);

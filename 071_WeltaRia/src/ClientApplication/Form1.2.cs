@@ -16,7 +16,7 @@ using TormeVex;
 using TormeVex.ZALDETIAArrayList3NameSpace;
 using TormeVex.NameValue;
 using TormeVex.PerformanceData;
-using TormeVex.PerformanceData.AddPerformanceDataStatic;
+using static TormeVex.PerformanceData.AddPerformanceDataStatic;
 using TormeVex.Quotation;
 using ZALDETIA.ContactManagement.Convert;
 using ZALDETIA.HelperClasses;
