@@ -551,6 +551,7 @@ namespace TormeVex
         ZalranoWindowDealerQuote,
         StockUnitMaster,
         LineItemMaster,
+        Configurable_WIP,
     }
 
     public enum ContactShippingRequiredField

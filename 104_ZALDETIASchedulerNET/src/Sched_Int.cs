@@ -335,7 +335,12 @@ namespace ZALDETIA.SchedulerNET
         AllInvoicesOnly = 1,
         PrintedInvoicesOnly = 2,
         NotPrintedInvoicesOnly = 3,
-        All = 4
+        All = 4,
+        RetrieveAll = All,
+        RetrieveOnlyWithoutInvoice = NoInvoice,
+        RetrieveOnlyWithInvoice = AllInvoicesOnly,
+        RetrieveOnlyPrinted = PrintedInvoicesOnly,
+        RetrieveOnlyNonPrinted = NotPrintedInvoicesOnly,
     }
 
     public enum SalesOrderBillableType
@@ -484,6 +489,10 @@ namespace ZALDETIA.SchedulerNET
         Open = 1,
         Billable = 2,
         Finished = 3,
+        FilterSalesOrderWithInvoice,
+        DueDate,
+        InvoiceFromWorkOrder,
+        SearchMultipleInvoices,
     }
 
     public enum SentInfoStatus

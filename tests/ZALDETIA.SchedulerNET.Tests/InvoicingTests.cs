@@ -1,0 +1,93 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using TormeVex;
+using TormeVex.Invoicing;
+using Xunit;
+using ZALDETIA.SchedulerNET.Invoicing;
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    public class InvoicingTests
+    {
+        private static T Field<T>(object owner, string name)
+        {
+            return (T)owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
+        }
+
+        private static LIOrder Line(ConfiguratorTypes type, double invoiced, params double[] completed)
+        {
+            LIOrder line = new LIOrder { LineItemMasterNumber = 2, LineNumber = 1, ConfiguratorType = type, Quantity = 12, QuantityShipped = 12, CurrentQuantityInvoiced = invoiced };
+            foreach (double quantity in completed)
+                line.WorkOrders.Add(new WorkOrderInfoForInvoicing { WorkOrderQuantity = quantity, Status = WorkOrderInfoEnum.Completed });
+            line.WorkOrders.Add(new WorkOrderInfoForInvoicing { WorkOrderQuantity = 4, Status = WorkOrderInfoEnum.NotCompleted });
+            return line;
+        }
+
+        private static List<bool> Accept(LIOrder line, double chosen)
+        {
+            using (formChangeInvoiceQuantity form = new formChangeInvoiceQuantity(line))
+            {
+                form.Initialize(null, null, false);
+                Field<ComboBox>(form, "cbCurrentQuantityInvoiced").SelectedItem = chosen;
+                form.GetType().GetMethod("bAccept_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { form, EventArgs.Empty });
+                Assert.Equal(DialogResult.OK, form.DialogResult);
+            }
+            return line.WorkOrders.ConvertAll(w => w.Invoiced);
+        }
+
+        [Fact]
+        public void ChoosingAQuantityInvoicesTheCompletedWorkOrdersInOrderUntilItIsUsedUp()
+        {
+            LIOrder line = Line(ConfiguratorTypes.WindowAndDoor, 8, 5, 3);
+            using (formChangeInvoiceQuantity form = new formChangeInvoiceQuantity(line))
+            {
+                ComboBox choices = Field<ComboBox>(form, "cbCurrentQuantityInvoiced");
+                Assert.Equal(new object[] { 0.0, 5.0, 8.0 }, choices.Items.Cast<object>().ToArray());
+                Assert.Equal(8.0, choices.SelectedItem);
+            }
+            Assert.Equal(new List<bool> { true, false, false }, Accept(line, 5.0));
+            Assert.Equal(5, line.CurrentQuantityInvoiced);
+        }
+
+        [Fact]
+        public void AConfigurableWorkInProcessLineInvoicesOnlyTheWorkOrderOfTheChosenQuantity()
+        {
+            LIOrder line = Line(ConfiguratorTypes.Configurable_WIP, 0, 5, 3);
+            using (formChangeInvoiceQuantity form = new formChangeInvoiceQuantity(line))
+            {
+                ComboBox choices = Field<ComboBox>(form, "cbCurrentQuantityInvoiced");
+                Assert.Equal(new object[] { 0.0, 3.0, 5.0, 8.0 }, choices.Items.Cast<object>().ToArray());
+            }
+            Assert.Equal(new List<bool> { false, true, false }, Accept(line, 3.0));
+        }
+
+        [Fact]
+        public void TheInvoiceSearchSendsThePrintedChoiceAndRefusesAShipDateRangeThatEndsBeforeItStarts()
+        {
+            using (InvoiceSearchControl search = new InvoiceSearchControl())
+            {
+                search.Initialize(null, null);
+                List<RetrieveSalesOrderType> searches = new List<RetrieveSalesOrderType>();
+                string[] fields = null;
+                search.searchEvent += (sender, type, searchFields, retrieve, start, end, billable, e) => { searches.Add(retrieve); fields = searchFields; };
+                Field<CheckBox>(search, "chkAdvancedSearch").Checked = true;
+                Field<TextBox>(search, "tbSONumber").Text = "SO-7";
+                Field<RadioButton>(search, "rbHaveInvoiceYes").Checked = true;
+                Field<RadioButton>(search, "rbPrintedInvoiceYes").Checked = true;
+                search.DoSearch();
+                Assert.Equal(new List<RetrieveSalesOrderType> { RetrieveSalesOrderType.PrintedInvoicesOnly }, searches);
+                Assert.Equal(new[] { "SO-7", "", "", "", "", "" }, fields);
+
+                Field<CheckBox>(search, "chkShipDateSearch").Checked = true;
+                Field<DateTimePicker>(search, "dtpStartRange").Value = new DateTime(2026, 3, 2);
+                Field<DateTimePicker>(search, "dtpEndRange").Value = new DateTime(2026, 3, 1);
+                string said = MessageBoxCloser.Run(search.DoSearch);
+                Assert.Contains("end date that comes after the start date", said);
+                Assert.Single(searches);
+            }
+        }
+    }
+}
