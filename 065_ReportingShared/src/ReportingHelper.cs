@@ -13,7 +13,7 @@ namespace ReportingShared
     /// Adds report metadata to report XML, writes shipment fields as XML elements, and saves report
     /// XML under timestamped file names with invalid characters stripped.
     /// </summary>
-    public class ReportingHelper
+    public partial class ReportingHelper
     {
         /// <summary>
         /// Each regex is a character class built from the platform's invalid characters;

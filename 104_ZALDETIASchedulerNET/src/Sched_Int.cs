@@ -141,6 +141,8 @@ namespace ZALDETIA.SchedulerNET
         InternalRequisition = 6,
         PickList = 7,
         CreditMemo = 8,
+        Credit = CreditMemo,
+        Creditmemo = CreditMemo,
     }
 
     public enum DataDefinitionRecordPattern
@@ -301,6 +303,8 @@ namespace ZALDETIA.SchedulerNET
         NotPrinted = 2,
         PrintedCreditInvoice = 3,
         NotPrintedCreditInvoice = 4,
+        ToBePrinted = NotPrinted,
+        CreditMemo = NotPrintedCreditInvoice,
     }
 
     public enum ProductionRunStatus
@@ -341,6 +345,7 @@ namespace ZALDETIA.SchedulerNET
         RetrieveOnlyWithInvoice = AllInvoicesOnly,
         RetrieveOnlyPrinted = PrintedInvoicesOnly,
         RetrieveOnlyNonPrinted = NotPrintedInvoicesOnly,
+        Tracked = 5,
     }
 
     public enum SalesOrderBillableType
@@ -457,6 +462,16 @@ namespace ZALDETIA.SchedulerNET
         InventoryCountReport = 38,
         InventoryTransferRequestReport = 39,
         ShipmentCompletionReport = 40,
+        CustomerInvoice = Invoice,
+        pAllCurrentWorkOrdersWithGroups = 41,
+        pDispatchSchedule,
+        rptCriticalComponents,
+        rptTagOutSheetWithResourceTotals,
+        rptConstraintsOptimizationResults,
+        sbwPrintTagOutSheetForResourceTotals,
+        rptWorkOrderDetail,
+        rptShipment,
+        FilteredReport,
     }
 
     /// <summary>
@@ -481,6 +496,10 @@ namespace ZALDETIA.SchedulerNET
         ClientsWithIssueableCreditMemo = 0,
         ClientsWithNonIssueableCreditMemo = 1,
         All = 2,
+        Issueable = ClientsWithIssueableCreditMemo,
+        NonIssueable = ClientsWithNonIssueableCreditMemo,
+        _noSearch = 3,
+        _searchBar,
     }
 
     public enum SearchSalesOrderFilterType
@@ -502,6 +521,8 @@ namespace ZALDETIA.SchedulerNET
         NotSent = 2,
         SentCreditInvoice = 3,
         NotSentCreditInvoice = 4,
+        ToBeSent = NotSent,
+        CreditMemo = NotSentCreditInvoice,
     }
 
     public enum ScheduleViews

@@ -12,6 +12,7 @@ using TormeVex.Scheduling;
 using ZALDETIA.ActiveReports;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.View;
+using ReportingShared;
 
 #endregion
 
@@ -228,7 +229,7 @@ namespace ZALDETIA.SchedulerNET
 			// below fill the view.
 			oView.ViewItems.Clear();
 
-			List<Guid> oWorkOrderGroupIDs = new List<Guid>();
+			List<int> oWorkOrderGroupIDs = new List<int>();
 			// The returned filter string is ignored; only the ID list filled through the ref
 			// parameter is used.
 			GetWorkOrderGroupsFromShipment(oShipmentList, ref oWorkOrderGroupIDs);
@@ -315,7 +316,7 @@ namespace ZALDETIA.SchedulerNET
 
 				myXmlTextWriter.WriteStartElement("Header");
 
-				ReportingHelper.GenerateShipmentInfo(myXmlTextWriter, oShip, BaseDataAccess);
+				ReportingHelper.GenerateShipmentInfo(myXmlTextWriter, oShip);
 
 				myXmlTextWriter.WriteEndElement();
 
@@ -506,10 +507,10 @@ namespace ZALDETIA.SchedulerNET
 		/// Fills the ID list, replacing whatever the caller passed. It also builds an IN filter
 		/// string; with no groups, the Substring call removes "(" and leaves an unbalanced filter.
 		/// </summary>
-		private static string GetWorkOrderGroupsFromShipment(ShipmentList oShipmentList, ref List<Guid> oWorkOrderGroupIDs)
+		private static string GetWorkOrderGroupsFromShipment(ShipmentList oShipmentList, ref List<int> oWorkOrderGroupIDs)
 		{
 			string sWorkOrderGroupIDs = "WorkOrderGroupID in(";
-			oWorkOrderGroupIDs = new List<Guid>();
+			oWorkOrderGroupIDs = new List<int>();
 			for (int shipNum = 0; shipNum < oShipmentList.Count; shipNum++)
 			{
 				Shipment oShip = oShipmentList[shipNum];
@@ -671,7 +672,7 @@ namespace ZALDETIA.SchedulerNET
 				DataTable receivingBranch = null;
 				if (shipment.ReceivingBranchID != 0)
 				{
-					receivingBranch = BaseDataAccess.GetBranch(shipment.ReceivingBranchID);
+					receivingBranch = BaseDataAccess.GetBranch(shipment.ReceivingBranchID.ToString());
 				}
 				//Replace the shipto fields with the receiving branch info
 				if (receivingBranch != null && receivingBranch.Rows.Count > 0)

@@ -4,6 +4,7 @@ using System.IO;
 using System.Drawing.Printing;
 
 using TormeVex;
+using ReportingShared;
 
 namespace ZALDETIA.SchedulerNET
 {

@@ -322,6 +322,8 @@ namespace ZALDETIA.View
         PurchasedParts = 21,
         QuoteHeader = 22,
         Trucks = 23,
+        MergedField,
+        Text,
     }
 
     /// <summary>

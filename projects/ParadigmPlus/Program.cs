@@ -92,19 +92,10 @@ namespace WeltaRia.ClientApplication
             return oAppObject;
         }
 
-        /// <summary>
-        /// The customer's programming points: class ProgrammingPointClass of assembly
-        /// ProgrammingPointAssembly, else the default ones (WeltaRia.ProgrammingPoints.ProgrammingPoints
-        /// of assembly ProgrammingPoints).
-        /// </summary>
+        /// <summary>The customer's programming points (see ProgrammingPointsHelper.CreateProgrammingPoints).</summary>
         public static AProgrammingPoints LoadProgrammingPoints(clsApplicationConfiguration AppConfig)
         {
-            string sAssembly = string.IsNullOrEmpty(AppConfig.ProgrammingPointAssembly) ? "ProgrammingPoints" : AppConfig.ProgrammingPointAssembly;
-            string sClassName = string.IsNullOrEmpty(AppConfig.ProgrammingPointClass) ? "WeltaRia.ProgrammingPoints.ProgrammingPoints" : AppConfig.ProgrammingPointClass;
-            AProgrammingPoints oProgrammingPoints = (AProgrammingPoints)Assembly.Load(sAssembly).CreateInstance(sClassName, true);
-            if (oProgrammingPoints == null)
-                throw new ApplicationException("Could not create Programming Point object " + sAssembly + "." + sClassName);
-            return oProgrammingPoints;
+            return ProgrammingPointsHelper.CreateProgrammingPoints(AppConfig);
         }
     }
 }

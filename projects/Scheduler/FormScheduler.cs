@@ -4,6 +4,7 @@ using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.ItemMasterControl;
 using ZALDETIA.SchedulerNET.BarCoding;
+using ZALDETIA.SchedulerNET.Invoicing;
 
 namespace ZALDETIA.SchedulerNET
 {
@@ -42,6 +43,8 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Purchasing", "Vendor Discount Templates", () => { FormVendorDiscountTemplates form = new FormVendorDiscountTemplates(); form.Initialize(m_oDataAccess, Icon); return form; });
             AddScreen("Purchasing", "Free On Board", () => new FormFreeOnBoard(Icon, m_oAppObject, m_oConfig, m_oDataAccess));
             AddScreen("Purchasing", "PO Shipping Methods", () => new FormPOShippingMethod(Icon, m_oAppObject, m_oConfig, m_oDataAccess));
+            AddScreen("Invoicing", "Invoices", () => { StandardInvoiceControl control = new StandardInvoiceControl(); control.Initialize(m_oAppObject, m_oDataAccess, m_oConfig, Icon); return control; });
+            AddScreen("Invoicing", "Credit Invoices", () => { CreditInvoiceControl control = new CreditInvoiceControl(); control.Initialize(m_oAppObject, m_oDataAccess, m_oConfig, Icon); return control; });
             AddScreen("Bar Coding", "Receive Parts", () => { FormReceiveParts form = new FormReceiveParts(); form.Initialize(m_oDataAccess, m_oConfig); return form; });
             AddScreen("Bar Coding", "Inventory Adjustment", () => { FormScanInventoryAdjustment form = new FormScanInventoryAdjustment(); if (form.Initialize(m_oDataAccess)) return form; form.Dispose(); return null; });
             AddScreen("Bar Coding", "Inventory Count", () => new FormScanInventoryCount(m_oDataAccess, m_oAppObject));

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex
 {
-    public class InsuranceCharge
+    public partial class InsuranceCharge
     {
         /// <summary>Takes the values of the columns named as its properties.</summary>
         public void LoadData(System.Data.IDataRecord record)

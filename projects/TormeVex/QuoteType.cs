@@ -3,5 +3,7 @@ namespace TormeVex
     public enum QuoteType
     {
         TwoStep,
+        Service,
+        ReturnDisplay,
     }
 }

@@ -6,7 +6,7 @@ namespace TormeVex
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class SetupCharge
     {
-        public float DealerPrice { get; set; }
+        public double DealerPrice { get; set; }
         public string Description { get; set; }
         public float ListPrice { get; set; }
         public string Name { get; set; }

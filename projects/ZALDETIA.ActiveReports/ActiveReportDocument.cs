@@ -24,10 +24,39 @@ namespace ZALDETIA.ActiveReports
 
         public int PageCount { get { return m_oDocument.Pages.Count; } }
 
+        /// <summary>The name the print job takes.</summary>
+        public string DocumentName
+        {
+            get { return m_oDocument.Name; }
+            set { m_oDocument.Name = value; }
+        }
+
+        /// <summary>The printer and its settings the document prints with (the default printer when not set).</summary>
+        public System.Drawing.Printing.PrinterSettings PrinterSettings
+        {
+            get { return m_oDocument.PrinterSettings; }
+            set { m_oDocument.PrinterSettings = value; }
+        }
+
+        public string PrinterName
+        {
+            get { return m_oDocument.PrinterSettings.PrinterName; }
+            set { m_oDocument.PrinterSettings.PrinterName = value; }
+        }
+
         /// <summary>Prints every page; in tablet mode without the print dialog, which is hard to use by touch.</summary>
         public void PrintDocument(bool ShowPrintDialog, bool ShowPreview, bool bTabletMode)
         {
             m_oDocument.Print(ShowPrintDialog && !bTabletMode, ShowPreview);
+        }
+
+        /// <summary>As above; a print still spooling after TimeoutSeconds (when above 0) is abandoned with a TimeoutException.</summary>
+        public void PrintDocument(bool ShowPrintDialog, bool ShowPreview, bool bTabletMode, int TimeoutSeconds)
+        {
+            System.Threading.Tasks.Task print = System.Threading.Tasks.Task.Run(() => PrintDocument(ShowPrintDialog, ShowPreview, bTabletMode));
+            if (TimeoutSeconds > 0 && !print.Wait(TimeoutSeconds * 1000))
+                throw new System.TimeoutException(string.Format("The report did not print within {0} seconds.", TimeoutSeconds));
+            print.Wait();
         }
 
         public void ExportPDFToFile(string FileName)

@@ -15,5 +15,16 @@ namespace ZALDETIA.ActiveReports
         public int PaperWidth { get; set; } = 850;
 
         public int PaperHeight { get; set; } = 1100;
+        /// <summary>The margins, in inches.</summary>
+        public float TopMargin { get; set; } = 1f;
+        public float BottomMargin { get; set; } = 1f;
+        public float LeftMargin { get; set; } = 1f;
+        public float RightMargin { get; set; } = 1f;
+        /// <summary>"Portrait" or "Landscape".</summary>
+        public string Orientation { get; set; } = "Portrait";
+        /// <summary>The printer tray and paper kind (System.Drawing.Printing's raw kinds).</summary>
+        public string PaperSourceName { get; set; } = string.Empty;
+        public int PaperSourceKind { get; set; }
+        public int PaperKind { get; set; }
     }
 }

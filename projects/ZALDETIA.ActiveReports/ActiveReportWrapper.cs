@@ -31,6 +31,12 @@ namespace ZALDETIA.ActiveReports
             m_oReport.DataSource = new XMLDataSource { FileURL = Path, RecordsetPattern = RecordSetPattern };
         }
 
+        /// <summary>As above; with DefinitionIsFile the definition names the layout's file.</summary>
+        public ActiveReportWrapper(ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences, string XMLDefinition, bool DefinitionIsFile, string RecordSetPattern, string Path)
+            : this(LayoutType, ScriptReferences, DefinitionIsFile ? File.ReadAllText(XMLDefinition) : XMLDefinition, RecordSetPattern, Path)
+        {
+        }
+
         /// <summary>A report with no layout yet; LoadLayoutFromXML gives it one.</summary>
         public ActiveReportWrapper(ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences)
         {
@@ -77,6 +83,36 @@ namespace ZALDETIA.ActiveReports
                     oSubReport.Report = oSub.Report;
                 }
             }
+        }
+
+        /// <summary>
+        /// Sets each subreport of the layout to the report of Reports (IActiveReport) with its name,
+        /// on the data file at Path; with Recursive, their own subreports too.
+        /// </summary>
+        public void LoadSubReports(string Path, bool Recursive, System.Collections.ArrayList Reports)
+        {
+            foreach (SubReport oSubReport in m_oReport.SubReports)
+            {
+                foreach (IActiveReport oDefinition in Reports)
+                {
+                    if (oDefinition.Name != oSubReport.ReportName)
+                        continue;
+                    ActiveReportWrapper oSub = new ActiveReportWrapper(oDefinition.LayoutType, ScriptReferences, oDefinition.Definition, oDefinition.RecordSetPattern, Path);
+                    if (Recursive)
+                        oSub.LoadSubReports(Path, true, Reports);
+                    oSubReport.Report = oSub.Report;
+                    break;
+                }
+            }
+        }
+
+        /// <summary>The names of the layout's subreports, each put into the format ("Name = '{0}'").</summary>
+        public List<string> GetSubReportNames(string Format)
+        {
+            List<string> names = new List<string>();
+            foreach (SubReport oSubReport in m_oReport.SubReports)
+                names.Add(string.Format(Format, oSubReport.ReportName));
+            return names;
         }
 
         public void RunReport(bool InBackground)

@@ -34,7 +34,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "ForceUpdatePKUponLIModification": ForceUpdatePKUponLIModification = bValue; break;
                 case "RunConfiguratorAfterShippingChanges": RunConfiguratorAfterShippingChanges = bValue; break;
                 case "ServiceOrdersSkipPKUpdate": ServiceOrdersSkipPKUpdate = bValue; break;
-                default: ProcessStockUnitSetting(Name, bValue); break;
+                default: ProcessStockUnitSetting(Name, sValue, bValue); break;
             }
         }
 

@@ -6,10 +6,12 @@ namespace ZALDETIA.ApplicationConfiguration
         /// <summary>Warnings from rerunning the configurator on a stock unit do not stop its update.</summary>
         public bool BypassSKUUpdateWarnings { get; private set; }
 
-        private void ProcessStockUnitSetting(string Name, bool bValue)
+        private void ProcessStockUnitSetting(string Name, string sValue, bool bValue)
         {
             if (Name == "BypassSKUUpdateWarnings")
                 BypassSKUUpdateWarnings = bValue;
+            else
+                ProcessInvoicingSetting(Name, sValue, bValue);
         }
     }
 }

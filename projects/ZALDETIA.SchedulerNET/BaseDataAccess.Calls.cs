@@ -343,7 +343,7 @@ namespace ZALDETIA.SchedulerNET
             return FillList<Invoicing.PayTerms>(Query("GetAllPayTerms"));
         }
 
-        public virtual CreditMemoItemCollection GetCreditMemosForInvoice(int InvoiceID, string SalesOrderNumber)
+        public virtual CreditMemoItemCollection GetCreditMemosForInvoice(Guid InvoiceID, string SalesOrderNumber)
         {
             CreditMemoItemCollection memos = new CreditMemoItemCollection();
             memos.AddRange(FillList<CreditMemoItem>(Query("GetCreditMemosForInvoice", "@InvoiceID", InvoiceID, "@SalesOrderNumber", SalesOrderNumber)));

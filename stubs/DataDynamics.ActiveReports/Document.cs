@@ -32,12 +32,13 @@ namespace DataDynamics.ActiveReports.Document
         public Document() { Pages = new List<Page>(); }
         public List<Page> Pages { get; private set; }
         public string Name { get; set; }
+        public PrinterSettings PrinterSettings { get; set; } = new PrinterSettings();
 
         /// <summary>Prints every page; false when the print dialog is cancelled.</summary>
         public bool Print(bool showPrintDialog, bool showPreview)
         {
             int next = 0;
-            using (PrintDocument print = new PrintDocument { DocumentName = Name ?? "" })
+            using (PrintDocument print = new PrintDocument { DocumentName = Name ?? "", PrinterSettings = PrinterSettings })
             {
                 print.BeginPrint += (s, e) => next = 0;
                 print.PrintPage += (s, e) =>

@@ -322,6 +322,43 @@ namespace ZALDETIA.SchedulerNET.Tests
             Writes.Add("delete ship method " + ShipMethod.ShipMethodID);
             return true;
         }
+
+        public List<SalesOrder> SalesOrders = new List<SalesOrder>();
+        public Dictionary<Guid, TormeVex.Invoicing.Invoice> Invoices = new Dictionary<Guid, TormeVex.Invoicing.Invoice>();
+
+        public override List<SalesOrder> SearchForSalesOrders(SearchSalesOrderFilterType SearchType, string SONumber, string PONumber, string ClientID,
+            string ClientName, string BillName, string ShipmentNumber, RetrieveSalesOrderType RetrieveType, DateTime StartShipDate, DateTime EndShipDate,
+            SalesOrderBillableType BillableType, bool Tracked)
+        {
+            Writes.Add("search sales orders " + SearchType + " '" + SONumber + "' retrieve " + (int)RetrieveType);
+            return SalesOrders.FindAll(so => SONumber == "" || so.SalesOrderNumber == SONumber);
+        }
+
+        public override void ClearInvoiceSummary()
+        {
+        }
+
+        public override TormeVex.Invoicing.InvoiceList GetInvoicesForSalesOrder(Guid QuoteID)
+        {
+            TormeVex.Invoicing.InvoiceList invoices = new TormeVex.Invoicing.InvoiceList();
+            invoices.AddRange(Invoices.Values.Where(i => i.QuoteID == QuoteID));
+            return invoices;
+        }
+
+        public override TormeVex.Invoicing.Invoice GetFullInvoice(Guid InvoiceID)
+        {
+            return Invoices[InvoiceID];
+        }
+
+        public override bool ServiceOrderLineInvoiceable(TormeVex.Invoicing.LIOrder Line, TormeVex.Invoicing.Invoice Invoice)
+        {
+            return false;
+        }
+
+        public override int GetNumberOfUninvoicedWorkOrders(string QuoteID)
+        {
+            return 0;
+        }
     }
 
     /// <summary>The main window's screens, each made and set up through its own Initialize, on data handed in.</summary>
@@ -622,6 +659,33 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(new[] { "Freight truck" }, list.Items.Cast<ListViewItem>().Select(i => i.Text));
             }
             Assert.Equal(new[] { "save ship method 2 Freight truck", "delete ship method 5" }, m_oData.Writes);
+        }
+
+        [Fact]
+        public void TheInvoicesScreenListsTheSalesOrdersASearchFindsAndBillsTheShippedUninvoicedUnitsOfTheFirstOnesInvoice()
+        {
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-7", ClientName = "Harbor Homes" };
+            m_oData.SalesOrders.Add(order);
+            m_oData.SalesOrders.Add(new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-8", ClientName = "Lakeside" });
+            TormeVex.Invoicing.Invoice invoice = new TormeVex.Invoicing.Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID, InvoiceNumber = "1001", InvoiceDate = new DateTime(2026, 3, 2) };
+            invoice.LineItems.Add(new TormeVex.Invoicing.LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 2, QuantityShipped = 2, DealerPrice = 50, DealerExtendedPrice = 100 });
+            invoice.LineItems.Add(new TormeVex.Invoicing.LIOrder { LineItemMasterNumber = 1, LineNumber = 2, Quantity = 3, QuantityShipped = 1, DealerPrice = 30, DealerExtendedPrice = 90 });
+            m_oData.Invoices.Add(invoice.InvoiceID, invoice);
+
+            Control screen = null;
+            List<string> said = MessageBoxCloser.Answer(() =>
+            {
+                screen = m_oWindow.OpenScreen("Invoicing/Invoices");
+                Find<Invoicing.InvoiceSearchControl>(screen, "invoiceSearchControl1").DoSearch();
+            }, dialog => DialogResult.OK);
+            Assert.Equal(new string[0], said);
+
+            DataGridView orders = Find<DataGridView>(screen, "dgvSalesOrders");
+            Assert.Equal(new object[] { "SO-7", "SO-8" }, orders.Rows.Cast<DataGridViewRow>().Select(r => r.Cells["chSONumber"].Value));
+            Assert.Contains("search sales orders FilterSalesOrderWithInvoice '' retrieve " + (int)RetrieveSalesOrderType.RetrieveAll, m_oData.Writes);
+            Assert.Equal("1001", Find<ComboBox>(screen, "cbInvoices").Text);
+            Assert.Equal("130", Find<TextBox>(screen, "txtSubTotal").Text);
+            Assert.Equal(130.ToString("N"), Find<TextBox>(screen, "txtTotalDue").Text);
         }
     }
 }

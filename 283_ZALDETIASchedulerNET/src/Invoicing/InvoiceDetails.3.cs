@@ -592,7 +592,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             }
             else
             {
-                string scheduleLocation = typeof(InvoiceDetails).Assembly.Location;
+                string scheduleLocation = typeof(InvoiceDetails).Assembly.Location.Replace('/', '\\');
                 // This keeps the path up to the last backslash of the assembly location, so the
                 // file must sit next to the DLL.
                 sSchedulerDatabasePath = scheduleLocation.Substring(0, scheduleLocation.LastIndexOf("\\")) + "\\PackagingList.xml";

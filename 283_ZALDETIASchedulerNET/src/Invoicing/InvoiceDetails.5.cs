@@ -72,7 +72,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             }
             else
             {
-                string sFileName = typeof(InvoiceDetails).Assembly.Location;
+                string sFileName = typeof(InvoiceDetails).Assembly.Location.Replace('/', '\\');
                 // Keeps everything up to the last backslash of the assembly path, i.e. the folder
                 // holding this assembly, and writes the file beside it. That folder must be
                 // writable by the user.
@@ -305,7 +305,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             }
             else
             {
-                string sFileName = typeof(InvoiceDetails).Assembly.Location;
+                string sFileName = typeof(InvoiceDetails).Assembly.Location.Replace('/', '\\');
                 sFilePath = sFileName.Substring(0, sFileName.LastIndexOf("\\")) + "\\InvoiceSummary - " + invoices.Count.ToString() + " - " + System.DateTime.Now.ToOADate().ToString()  + ".xml";
             }
 

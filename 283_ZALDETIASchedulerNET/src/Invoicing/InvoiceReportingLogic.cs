@@ -12,6 +12,7 @@ using System.Xml.XPath;
 using ZALDETIA.SchedulerNET;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.User;
+using ReportingShared;
 
 namespace ZALDETIA.SchedulerNET.Invoicing
 {

@@ -977,7 +977,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             if (cbxClientName.Checked && cboClientName.Text.Trim().Length > 0)
             {
                 strClientName = cboClientName.Text.Trim();
-                strClientName = SQLHelper.MakeSQLSafeWithWildcards(strClientName.Trim());
+                strClientName = SQLHelper.MakeSQLStatementSafeQuotesAllowed(strClientName.Trim());
                 // The user's * becomes a SQL % wildcard. Any doubled single quote left after the
                 // helper is turned back into one.
                 strClientName = strClientName.Replace("*", "%");
@@ -1085,7 +1085,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                         }
                         else
                         {
-                            string sExeLocation = (typeof(InvoiceDetails)).Assembly.Location;
+                            string sExeLocation = (typeof(InvoiceDetails)).Assembly.Location.Replace('/', '\\');
 
                             xmlFilePath = sExeLocation.Substring(0, sExeLocation.LastIndexOf("\\")) + "\\" + info.InvoiceID.ToString() + ".xml";
                         }
@@ -1150,7 +1150,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                         }
                         else
                         {
-                            string sExeLocation = (typeof(InvoiceDetails)).Assembly.Location;
+                            string sExeLocation = (typeof(InvoiceDetails)).Assembly.Location.Replace('/', '\\');
 
                             xmlFilePath = sExeLocation.Substring(0, sExeLocation.LastIndexOf("\\")) + "\\" + info.InvoiceID.ToString() + ".xml";
                         }
@@ -1233,7 +1233,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                     }
                     else
                     {
-                        string sExeLocation = (typeof(InvoiceDetails)).Assembly.Location;
+                        string sExeLocation = (typeof(InvoiceDetails)).Assembly.Location.Replace('/', '\\');
 
                         xmlFilePath = sExeLocation.Substring(0, sExeLocation.LastIndexOf("\\")) + "\\" + info.InvoiceID.ToString() + ".xml";
                     }

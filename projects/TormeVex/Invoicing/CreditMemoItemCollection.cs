@@ -1,9 +1,14 @@
-using System.Collections.Generic;
+using System.Collections;
 
 namespace TormeVex.Invoicing
 {
-    /// <summary>Credit memos of an invoice or a client.</summary>
-    public class CreditMemoItemCollection : List<CreditMemoItem>
+    /// <summary>Credit memos of an invoice or a client; the indexer gives them typed.</summary>
+    public class CreditMemoItemCollection : ArrayList
     {
+        public new CreditMemoItem this[int index]
+        {
+            get { return (CreditMemoItem)base[index]; }
+            set { base[index] = value; }
+        }
     }
 }

@@ -5,10 +5,10 @@ using System.Xml;
 namespace TormeVex.Invoicing
 {
     /// <summary>An invoice of a sales order: its number, client, date and the credit memos applied to it.</summary>
-    public class Invoice
+    public partial class Invoice
     {
-        public int InvoiceID { get; set; }
-        public int InvoiceNumber { get; set; }
+        public Guid InvoiceID { get; set; }
+        public string InvoiceNumber { get; set; } = string.Empty;
         public Guid ClientID { get; set; }
         public Guid QuoteID { get; set; }
         public string SalesOrderNumber { get; set; } = string.Empty;
@@ -24,7 +24,7 @@ namespace TormeVex.Invoicing
             XmlWriter writer = XmlWriter.Create(sb, XmlSettingHelper.GetSettings());
             writer.WriteStartElement("Invoice");
             writer.WriteElementString("InvoiceID", InvoiceID.ToString());
-            writer.WriteElementString("InvoiceNumber", InvoiceNumber.ToString());
+            writer.WriteElementString("InvoiceNumber", InvoiceNumber ?? string.Empty);
             writer.WriteElementString("ClientID", ClientID.ToString());
             writer.WriteElementString("QuoteID", QuoteID.ToString());
             writer.WriteElementString("SalesOrderNumber", SalesOrderNumber ?? string.Empty);

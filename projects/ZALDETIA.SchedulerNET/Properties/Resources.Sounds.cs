@@ -1,8 +1,9 @@
 namespace ZALDETIA.SchedulerNET.Properties
 {
     /// <summary>
-    /// The scan screens' sounds, which 283's copy of this class holds: the parts build as one
-    /// assembly, where 082's copy stands for the class, so they are added to it here.
+    /// The scan screens' sounds and the invoice screens' toolbar images, which 283's copy of this
+    /// class holds: the parts build as one assembly, where 082's copy stands for the class, so they
+    /// are added to it here.
     /// </summary>
     internal partial class Resources
     {
@@ -14,6 +15,26 @@ namespace ZALDETIA.SchedulerNET.Properties
         internal static System.IO.UnmanagedMemoryStream Warning
         {
             get { return ResourceManager.GetStream("Warning", Culture); }
+        }
+
+        internal static System.Drawing.Bitmap XPInvoice
+        {
+            get { return (System.Drawing.Bitmap)ResourceManager.GetObject("XPInvoice", Culture); }
+        }
+
+        internal static System.Drawing.Bitmap XPInvoiceNext
+        {
+            get { return (System.Drawing.Bitmap)ResourceManager.GetObject("XPInvoiceNext", Culture); }
+        }
+
+        internal static System.Drawing.Bitmap XPPricing
+        {
+            get { return (System.Drawing.Bitmap)ResourceManager.GetObject("XPPricing", Culture); }
+        }
+
+        internal static System.Drawing.Bitmap XPSearch
+        {
+            get { return (System.Drawing.Bitmap)ResourceManager.GetObject("XPSearch", Culture); }
         }
     }
 }

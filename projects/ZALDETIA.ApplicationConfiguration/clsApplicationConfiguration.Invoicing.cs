@@ -1,0 +1,23 @@
+namespace ZALDETIA.ApplicationConfiguration
+{
+    /// <summary>The settings the scheduler's invoicing (283) reads.</summary>
+    public partial class clsApplicationConfiguration
+    {
+        public bool AllowQuoteDiscounts { get; private set; }
+        public bool InsuranceCharges { get; private set; }
+        /// <summary>What the system calls cash deposits, and a tax exemption.</summary>
+        public string CashDepositsDisplayNamePlural { get; private set; } = string.Empty;
+        public string TaxExemptDisplayName { get; private set; } = string.Empty;
+
+        private void ProcessInvoicingSetting(string Name, string sValue, bool bValue)
+        {
+            switch (Name)
+            {
+                case "AllowQuoteDiscounts": AllowQuoteDiscounts = bValue; break;
+                case "InsuranceCharges": InsuranceCharges = bValue; break;
+                case "CashDepositsDisplayNamePlural": CashDepositsDisplayNamePlural = sValue; break;
+                case "TaxExemptDisplayName": TaxExemptDisplayName = sValue; break;
+            }
+        }
+    }
+}

@@ -1,0 +1,112 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using System.IO;
+using System.Windows.Forms;
+using TormeVex;
+using ZALDETIA.ActiveReports;
+using ZALDETIA.ApplicationObject;
+
+namespace ZALDETIA.SchedulerNET
+{
+    /// <summary>
+    /// Faxes a report: runs it over its data file, and queues it as a PDF in the server's fax queue
+    /// (the fax server sends from there) with the number and header the user gives. Shown, it asks
+    /// for them; NoDisplayedFax and SendMultipleFaxes queue the next report with the last ones given.
+    /// </summary>
+    public class FormEditFax : Form
+    {
+        private static string s_sLastFaxNumber = string.Empty;
+        private readonly clsApplicationObject m_oAppObject;
+        private readonly string m_sDataSourcePath, m_sDefinition, m_sRecordSetPattern, m_sParentID;
+        private readonly FaxDataParentIDTypes m_eParentType;
+        private readonly ActiveReportLayoutType m_eLayoutType;
+        private readonly List<ScriptReference> m_oScriptReferences;
+        private readonly int m_iTimeout;
+        private readonly TextBox txtFaxNumber = new TextBox { Location = new Point(100, 12), Width = 220 };
+        private readonly TextBox txtHeader = new TextBox { Location = new Point(100, 40), Width = 220 };
+
+        public FormEditFax(Icon Icon, clsApplicationObject AppObject, string DataSourcePath, string ReportName, string Definition, string RecordSetPattern,
+            ArrayList AllReports, FaxDataParentIDTypes ParentType, string ParentID, string Header, int InvoiceMethod,
+            ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences, int Timeout)
+        {
+            m_oAppObject = AppObject;
+            m_sDataSourcePath = DataSourcePath;
+            m_sDefinition = Definition;
+            m_sRecordSetPattern = RecordSetPattern;
+            m_eParentType = ParentType;
+            m_sParentID = ParentID;
+            m_eLayoutType = LayoutType;
+            m_oScriptReferences = ScriptReferences;
+            m_iTimeout = Timeout;
+            Text = "Fax " + ReportName;
+            if (Icon != null)
+                this.Icon = Icon;
+            Size = new Size(350, 140);
+            StartPosition = FormStartPosition.CenterParent;
+            txtFaxNumber.Text = s_sLastFaxNumber;
+            txtHeader.Text = Header;
+            Button send = new Button { Text = "Send", Location = new Point(164, 70) };
+            Button cancel = new Button { Text = "Cancel", Location = new Point(245, 70), DialogResult = DialogResult.Cancel };
+            send.Click += (s, e) =>
+            {
+                s_sLastFaxNumber = txtFaxNumber.Text.Trim();
+                QueueFax();
+                DialogResult = DialogResult.OK;
+            };
+            Controls.AddRange(new Control[] { new Label { Text = "Fax number:", Location = new Point(12, 15), AutoSize = true }, txtFaxNumber,
+                new Label { Text = "Header:", Location = new Point(12, 43), AutoSize = true }, txtHeader, send, cancel });
+            AcceptButton = send;
+            CancelButton = cancel;
+        }
+
+        /// <summary>Queues the fax without asking, to the number last given.</summary>
+        public void NoDisplayedFax()
+        {
+            QueueFax();
+        }
+
+        /// <summary>Queues the fax without asking, to the number last given (one of several sent in a row).</summary>
+        public void SendMultipleFaxes()
+        {
+            QueueFax();
+        }
+
+        private void QueueFax()
+        {
+            string pdf = Path.GetTempFileName();
+            try
+            {
+                using (ActiveReportWrapper report = new ActiveReportWrapper(m_eLayoutType, m_oScriptReferences, m_sDefinition, m_sRecordSetPattern, m_sDataSourcePath))
+                {
+                    report.RunReport(m_iTimeout, false);
+                    report.GetDocument().ExportPDFToFile(pdf);
+                }
+                FaxQueueData fax = new FaxQueueData
+                {
+                    ID = Guid.NewGuid(),
+                    FaxData = File.ReadAllBytes(pdf),
+                    FaxDataType = FaxDataTypes.PDF,
+                    FaxDataSource = FaxDataSources.Calnovio,
+                    FaxStatus = FaxStatuses.Pending,
+                    QueueDate = DateTime.Now,
+                    SubmitterUserID = m_oAppObject.User.UserID,
+                    FaxDataParentIDType = m_eParentType,
+                    FaxNumber = s_sLastFaxNumber,
+                    Header = txtHeader.Text,
+                };
+                int parentIntID;
+                if (int.TryParse(m_sParentID, out parentIntID))
+                    fax.ParentIntID = parentIntID;
+                else
+                    fax.ParentID = new Guid(m_sParentID);
+                m_oAppObject.RemoteDataAccessSQL.SaveFaxQueueData(fax);
+            }
+            finally
+            {
+                File.Delete(pdf);
+            }
+        }
+    }
+}

@@ -1,0 +1,107 @@
+using System;
+using System.Collections;
+using System.Drawing;
+using System.Windows.Forms;
+using TormeVex;
+
+namespace ZALDETIA.SchedulerNET
+{
+    /// <summary>
+    /// The report chooser the scheduler's print and fax screens open: the reports they may print,
+    /// each checked to take part, with buttons to print or fax the checked ones or view the
+    /// selected one. The screen that opens it does the work in its handlers.
+    /// </summary>
+    public class ReportChooser : Form
+    {
+        public delegate void OnPrintReportsHandler(ArrayList Reports);
+        public delegate void OnViewReportHandler(IActiveReport Report);
+        public delegate void OnFaxReportsHandler(ArrayList Faxes);
+
+        public event OnPrintReportsHandler PrintReports;
+        public event OnViewReportHandler ViewReport;
+        public event OnFaxReportsHandler FaxReports;
+
+        private readonly CheckedListBox lstReports = new CheckedListBox { Dock = DockStyle.Fill, CheckOnClick = true };
+        private readonly FlowLayoutPanel pnlButtons = new FlowLayoutPanel { Dock = DockStyle.Bottom, Height = 36, FlowDirection = FlowDirection.RightToLeft };
+
+        /// <summary>Print and view.</summary>
+        public ReportChooser(ArrayList Reports) : this(Reports, true, false)
+        {
+        }
+
+        /// <summary>Print (with view) or fax, as the flags say.</summary>
+        public ReportChooser(ArrayList Reports, bool AllowPrint, bool AllowFax)
+        {
+            Text = "Choose Reports";
+            Size = new Size(360, 320);
+            StartPosition = FormStartPosition.CenterParent;
+            foreach (IActiveReport report in Reports)
+                lstReports.Items.Add(new ReportItem(report), true);
+            Controls.Add(lstReports);
+            Controls.Add(pnlButtons);
+            AddButton("Close", (s, e) => { DialogResult = DialogResult.Cancel; });
+            if (AllowFax)
+                AddButton("Fax", (s, e) => { faxReports(false); DialogResult = DialogResult.OK; });
+            if (AllowPrint)
+            {
+                AddButton("Print", (s, e) => { printReports(false); DialogResult = DialogResult.OK; });
+                AddButton("View", (s, e) => ViewSelected());
+            }
+        }
+
+        private void AddButton(string Caption, EventHandler Click)
+        {
+            Button button = new Button { Text = Caption, AutoSize = true };
+            button.Click += Click;
+            pnlButtons.Controls.Add(button);
+        }
+
+        /// <summary>The checked reports, or every report when All.</summary>
+        private ArrayList Chosen(bool All)
+        {
+            ArrayList reports = new ArrayList();
+            for (int i = 0; i < lstReports.Items.Count; i++)
+                if (All || lstReports.GetItemChecked(i))
+                    reports.Add(((ReportItem)lstReports.Items[i]).Report);
+            return reports;
+        }
+
+        /// <summary>Prints the checked reports (every report when All) through the PrintReports handlers.</summary>
+        public void printReports(bool All)
+        {
+            ArrayList reports = Chosen(All);
+            if (reports.Count > 0 && PrintReports != null)
+                PrintReports(reports);
+        }
+
+        /// <summary>Faxes the checked reports (every report when All) through the FaxReports handlers.</summary>
+        public void faxReports(bool All)
+        {
+            ArrayList reports = Chosen(All);
+            if (reports.Count > 0 && FaxReports != null)
+                FaxReports(reports);
+        }
+
+        private void ViewSelected()
+        {
+            ReportItem item = lstReports.SelectedItem as ReportItem;
+            if (item != null && ViewReport != null)
+                ViewReport(item.Report);
+        }
+
+        private class ReportItem
+        {
+            public ReportItem(IActiveReport Report)
+            {
+                this.Report = Report;
+            }
+
+            public IActiveReport Report { get; }
+
+            public override string ToString()
+            {
+                return Report.Name;
+            }
+        }
+    }
+}

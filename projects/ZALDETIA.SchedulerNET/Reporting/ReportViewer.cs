@@ -1,0 +1,73 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Windows.Forms;
+using TormeVex;
+using ZALDETIA.ActiveReports;
+
+namespace ZALDETIA.SchedulerNET
+{
+    /// <summary>
+    /// The scheduler's report preview: runs a report over its data file (sub-reports from the data
+    /// access when there is one, else from the reports handed in) and shows it, with a Print button
+    /// that prints it and records that print was chosen.
+    /// </summary>
+    public class ReportViewer : Form
+    {
+        private BaseDataAccess m_oDataAccess;
+        private ActiveReportViewer m_oViewer;
+        private ActiveReportWrapper m_oReport;
+
+        public ReportViewer()
+        {
+            Text = "Report";
+            Size = new Size(900, 700);
+            StartPosition = FormStartPosition.CenterParent;
+            Button print = new Button { Text = "Print", Dock = DockStyle.Top };
+            print.Click += (s, e) => Print();
+            Controls.Add(print);
+        }
+
+        /// <summary>Whether the report was printed from the viewer.</summary>
+        public bool PrintClicked { get; private set; }
+
+        public void Initialize(BaseDataAccess DataAccess)
+        {
+            m_oDataAccess = DataAccess;
+        }
+
+        /// <summary>Runs the report on the data file; false (with the error shown) when it could not.</summary>
+        public bool DisplayReport(string Path, string ReportName, string XMLDefinition, string RecordSetPattern, ArrayList AllActiveReports,
+            ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences)
+        {
+            try
+            {
+                m_oReport = new ActiveReportWrapper(LayoutType, ScriptReferences, XMLDefinition, RecordSetPattern, Path);
+                ArrayList subReports = m_oDataAccess != null ? ReportingShared.GetSubReports(Path, m_oReport, m_oDataAccess) : AllActiveReports;
+                if (subReports != null && subReports.Count > 0)
+                    m_oReport.LoadSubReports(Path, true, subReports);
+                m_oReport.RunReport(false);
+                m_oViewer = new ActiveReportViewer(LayoutType);
+                m_oViewer.SetDocument(m_oReport);
+                m_oViewer.ViewerControl.Dock = DockStyle.Fill;
+                Controls.Add(m_oViewer.ViewerControl);
+                m_oViewer.ViewerControl.BringToFront();
+                Text = ReportName;
+                return true;
+            }
+            catch (Exception ex)
+            {
+                using (ZALDETIA.Errorhandler.ErrorHandler oErrorDlg = new ZALDETIA.Errorhandler.ErrorHandler(ex))
+                    oErrorDlg.ShowDialog();
+                return false;
+            }
+        }
+
+        private void Print()
+        {
+            m_oViewer.GetDocument().PrintDocument(true, false, false);
+            PrintClicked = true;
+        }
+    }
+}
