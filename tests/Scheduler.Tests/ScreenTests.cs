@@ -355,6 +355,49 @@ namespace ZALDETIA.SchedulerNET.Tests
             return false;
         }
 
+        public List<TormeVex.ClientInfo> Clients = new List<TormeVex.ClientInfo>();
+        public List<TormeVex.Invoicing.Invoice> SavedInvoices = new List<TormeVex.Invoicing.Invoice>();
+
+        public override DataTable GetAllCreditMemoType()
+        {
+            DataTable types = Table("ID", "Name");
+            types.Rows.Add("1", "Damage");
+            return types;
+        }
+
+        public override List<TormeVex.ClientInfo> SearchForClients(string ClientNumber, string ClientName, string SalesOrder, Guid ClientID, SearchClientFilterType SearchType)
+        {
+            return Clients;
+        }
+
+        public override TormeVex.Invoicing.Invoice CreateNewCreditInvoiceForClient(Guid ClientID, string SalesOrder)
+        {
+            TormeVex.Invoicing.Invoice invoice = new TormeVex.Invoicing.Invoice { InvoiceID = Guid.NewGuid(), ClientID = ClientID, InvoiceDate = new DateTime(2026, 3, 2) };
+            invoice.CreditMemos.Add(new TormeVex.Invoicing.CreditMemoItem { CreditMemoID = 4, Description = "Damaged sash", OrderNumber = "SO-7", Amount = 25.5 });
+            invoice.CreditMemos.Add(new TormeVex.Invoicing.CreditMemoItem { CreditMemoID = 5, Description = "Late delivery", OrderNumber = "SO-9", Amount = 10 });
+            return invoice;
+        }
+
+        public override bool CheckDuplicateInvoiceNumber(string InvoiceNumber)
+        {
+            return false;
+        }
+
+        public override string CheckInvoiceIntegrationStatus(TormeVex.Invoicing.Invoice Invoice)
+        {
+            return string.Empty;
+        }
+
+        public override void SaveInvoice(TormeVex.Invoicing.Invoice Invoice, out SaveInvoiceResult Result, bool CheckNewerInvoice)
+        {
+            SavedInvoices.Add(Invoice);
+            Result = SaveInvoiceResult.Success;
+        }
+
+        public override void AddInvoiceToSummary(TormeVex.Invoicing.Invoice Invoice)
+        {
+        }
+
         public override int GetNumberOfUninvoicedWorkOrders(string QuoteID)
         {
             return 0;
@@ -686,6 +729,32 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal("1001", Find<ComboBox>(screen, "cbInvoices").Text);
             Assert.Equal("130", Find<TextBox>(screen, "txtSubTotal").Text);
             Assert.Equal(130.ToString("N"), Find<TextBox>(screen, "txtTotalDue").Text);
+        }
+
+        [Fact]
+        public void ACreditInvoiceTakesTheClientsCreditsMovedOntoItAndIsRefusedWithoutAny()
+        {
+            m_oData.Clients.Add(new TormeVex.ClientInfo { ClientID = Guid.NewGuid(), ClientName = "Harbor Homes", ClientIntegrationID = "HH-1", IssueableCredits = 35.5 });
+            Control screen = m_oWindow.OpenScreen("Invoicing/Credit Invoices");
+            ListView clients = Find<ListView>(screen, "lvClients");
+            Assert.Equal(new[] { "Harbor Homes", "HH-1", "35.5" }, clients.Items[0].SubItems.Cast<ListViewItem.ListViewSubItem>().Select(i => i.Text));
+
+            clients.Items[0].Selected = true;
+            ListView available = Find<ListView>(screen, "lvAvailableCredits");
+            Assert.Equal(new[] { "Damaged sash", "Late delivery" }, available.Items.Cast<ListViewItem>().Select(i => i.Text));
+            Find<TextBox>(screen, "txbInvoiceNumber").Text = "CM-12";
+            ToolStripItem save = Find<ToolStrip>(screen, "adddelToolStrip").Items["btnSave"];
+            List<string> said = MessageBoxCloser.Answer(save.PerformClick, dialog => DialogResult.OK);
+            Assert.Equal(new[] { "Please add credits to invoice." }, said);
+            Assert.Empty(m_oData.SavedInvoices);
+
+            available.Items[0].Selected = true;
+            Find<Button>(screen, "btnAddToInvoice").PerformClick();
+            save.PerformClick();
+            TormeVex.Invoicing.Invoice saved = m_oData.SavedInvoices.Single();
+            Assert.Equal("CM-12", saved.InvoiceNumber);
+            Assert.Equal(-25.5, saved.GrandTotal);
+            Assert.Equal(new[] { 4 }, saved.CreditMemos.Cast<TormeVex.Invoicing.CreditMemoItem>().Select(m => m.CreditMemoID));
         }
     }
 }
