@@ -113,13 +113,14 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>
-        /// Saves the invoice with its lines (as XML). The server answers whether someone else
+        /// Saves the invoice with its lines and credit memos (as XML) and the charges it bills. The server answers whether someone else
         /// changed it first or a newer invoice of the sales order exists; otherwise it is saved.
         /// </summary>
         public virtual void SaveInvoice(Invoice Invoice, out SaveInvoiceResult Result, bool CheckNewerInvoice)
         {
             object answer = Scalar("SaveInvoice", "@InvoiceID", Invoice.InvoiceID, "@QuoteID", Invoice.QuoteID, "@InvoiceNumber", Invoice.InvoiceNumber,
-                "@InvoiceDate", Invoice.InvoiceDate, "@Invoice", ModelData.ToXml(Invoice), "@CheckNewerInvoice", CheckNewerInvoice);
+                "@InvoiceDate", Invoice.InvoiceDate, "@Invoice", ModelData.ToXml(Invoice), "@AppliedSetupChargeIDs", AppliedSetupChargeIDs(Invoice),
+                "@AppliedInsuranceChargeIDs", AppliedInsuranceChargeIDs(Invoice), "@CheckNewerInvoice", CheckNewerInvoice);
             Result = answer == null || answer == DBNull.Value ? SaveInvoiceResult.Success : (SaveInvoiceResult)Convert.ToInt32(answer);
             if (Result == SaveInvoiceResult.Success)
                 Invoice.HasBeenSaved = true;
@@ -128,7 +129,19 @@ namespace ZALDETIA.SchedulerNET
         public virtual void PopulateSaveInvoiceWorkingTable(Guid QueueID, List<Invoice> Invoices)
         {
             foreach (Invoice invoice in Invoices)
-                Execute("PopulateSaveInvoiceWorkingTable", "@QueueID", QueueID, "@QuoteID", invoice.QuoteID, "@Invoice", ModelData.ToXml(invoice));
+                Execute("PopulateSaveInvoiceWorkingTable", "@QueueID", QueueID, "@QuoteID", invoice.QuoteID, "@Invoice", ModelData.ToXml(invoice),
+                    "@AppliedSetupChargeIDs", AppliedSetupChargeIDs(invoice), "@AppliedInsuranceChargeIDs", AppliedInsuranceChargeIDs(invoice));
+        }
+
+        /// <summary>The IDs (a comma list) of the setup charges the invoice bills.</summary>
+        private static string AppliedSetupChargeIDs(Invoice Invoice)
+        {
+            return string.Join(",", Invoice.SetupCharges.FindAll(c => c.AppliedToInvoice).ConvertAll(c => c.SetupChargeID.ToString()));
+        }
+
+        private static string AppliedInsuranceChargeIDs(Invoice Invoice)
+        {
+            return string.Join(",", Invoice.InsuranceCharges.FindAll(c => c.AppliedToInvoice).ConvertAll(c => c.ChargeID.ToString()));
         }
 
         /// <summary>Saves the invoices queued under QueueID in one go; Result holds the server's row per invoice.</summary>

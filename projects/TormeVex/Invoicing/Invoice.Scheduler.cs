@@ -8,6 +8,7 @@ namespace TormeVex.Invoicing
     /// orders, what this invoice charges, and the sales order's totals and what earlier invoices
     /// already billed of them (the screens work out what is left).
     /// </summary>
+    [System.Xml.Serialization.XmlInclude(typeof(LIOrder)), System.Xml.Serialization.XmlInclude(typeof(CreditMemoItem))]
     public partial class Invoice : IPrintableInvoice
     {
         public bool HasBeenSaved { get; set; }
@@ -28,7 +29,10 @@ namespace TormeVex.Invoicing
         public int InvoiceMethod { get; set; }
         public DateTime LatestShipDate { get; set; }
         public LIOrderCollection LineItems { get; set; } = new LIOrderCollection();
+        /// <summary>The order's setup and insurance charges (AppliedToInvoice: this invoice bills it); saved by ID, not in the invoice's XML.</summary>
+        [System.Xml.Serialization.XmlIgnore]
         public List<SetupCharge> SetupCharges { get; set; } = new List<SetupCharge>();
+        [System.Xml.Serialization.XmlIgnore]
         public List<InsuranceCharge> InsuranceCharges { get; set; } = new List<InsuranceCharge>();
 
         // This invoice's charges.
