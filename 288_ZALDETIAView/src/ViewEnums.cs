@@ -322,7 +322,6 @@ namespace ZALDETIA.View
         PurchasedParts = 21,
         QuoteHeader = 22,
         Trucks = 23,
-        MergedField,
         Text,
     }
 
