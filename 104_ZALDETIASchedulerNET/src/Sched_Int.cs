@@ -141,6 +141,8 @@ namespace ZALDETIA.SchedulerNET
         InternalRequisition = 6,
         PickList = 7,
         CreditMemo = 8,
+        Credit = CreditMemo,
+        Creditmemo = CreditMemo,
     }
 
     public enum DataDefinitionRecordPattern
@@ -301,6 +303,8 @@ namespace ZALDETIA.SchedulerNET
         NotPrinted = 2,
         PrintedCreditInvoice = 3,
         NotPrintedCreditInvoice = 4,
+        ToBePrinted = NotPrinted,
+        CreditMemo = NotPrintedCreditInvoice,
     }
 
     public enum ProductionRunStatus
@@ -335,7 +339,13 @@ namespace ZALDETIA.SchedulerNET
         AllInvoicesOnly = 1,
         PrintedInvoicesOnly = 2,
         NotPrintedInvoicesOnly = 3,
-        All = 4
+        All = 4,
+        RetrieveAll = All,
+        RetrieveOnlyWithoutInvoice = NoInvoice,
+        RetrieveOnlyWithInvoice = AllInvoicesOnly,
+        RetrieveOnlyPrinted = PrintedInvoicesOnly,
+        RetrieveOnlyNonPrinted = NotPrintedInvoicesOnly,
+        Tracked = 5,
     }
 
     public enum SalesOrderBillableType
@@ -452,6 +462,16 @@ namespace ZALDETIA.SchedulerNET
         InventoryCountReport = 38,
         InventoryTransferRequestReport = 39,
         ShipmentCompletionReport = 40,
+        CustomerInvoice = Invoice,
+        pAllCurrentWorkOrdersWithGroups = 41,
+        pDispatchSchedule,
+        rptCriticalComponents,
+        rptTagOutSheetWithResourceTotals,
+        rptConstraintsOptimizationResults,
+        sbwPrintTagOutSheetForResourceTotals,
+        rptWorkOrderDetail,
+        rptShipment,
+        FilteredReport,
     }
 
     /// <summary>
@@ -476,6 +496,10 @@ namespace ZALDETIA.SchedulerNET
         ClientsWithIssueableCreditMemo = 0,
         ClientsWithNonIssueableCreditMemo = 1,
         All = 2,
+        Issueable = ClientsWithIssueableCreditMemo,
+        NonIssueable = ClientsWithNonIssueableCreditMemo,
+        _noSearch = 3,
+        _searchBar,
     }
 
     public enum SearchSalesOrderFilterType
@@ -484,6 +508,10 @@ namespace ZALDETIA.SchedulerNET
         Open = 1,
         Billable = 2,
         Finished = 3,
+        FilterSalesOrderWithInvoice,
+        DueDate,
+        InvoiceFromWorkOrder,
+        SearchMultipleInvoices,
     }
 
     public enum SentInfoStatus
@@ -493,6 +521,8 @@ namespace ZALDETIA.SchedulerNET
         NotSent = 2,
         SentCreditInvoice = 3,
         NotSentCreditInvoice = 4,
+        ToBeSent = NotSent,
+        CreditMemo = NotSentCreditInvoice,
     }
 
     public enum ScheduleViews

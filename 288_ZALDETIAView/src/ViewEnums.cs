@@ -322,6 +322,7 @@ namespace ZALDETIA.View
         PurchasedParts = 21,
         QuoteHeader = 22,
         Trucks = 23,
+        Text,
     }
 
     /// <summary>

@@ -56,6 +56,7 @@ namespace ZALDETIA.ApplicationConfiguration
                     if (int.TryParse(sValue, out iValue))
                         MaximumLineItemMastersPerQuote = iValue;
                     break;
+                default: ProcessInvoicingSetting(Name, sValue, bValue); break;
             }
         }
     }

@@ -322,6 +322,86 @@ namespace ZALDETIA.SchedulerNET.Tests
             Writes.Add("delete ship method " + ShipMethod.ShipMethodID);
             return true;
         }
+
+        public List<SalesOrder> SalesOrders = new List<SalesOrder>();
+        public Dictionary<Guid, TormeVex.Invoicing.Invoice> Invoices = new Dictionary<Guid, TormeVex.Invoicing.Invoice>();
+
+        public override List<SalesOrder> SearchForSalesOrders(SearchSalesOrderFilterType SearchType, string SONumber, string PONumber, string ClientID,
+            string ClientName, string BillName, string ShipmentNumber, RetrieveSalesOrderType RetrieveType, DateTime StartShipDate, DateTime EndShipDate,
+            SalesOrderBillableType BillableType, bool Tracked)
+        {
+            Writes.Add("search sales orders " + SearchType + " '" + SONumber + "' retrieve " + (int)RetrieveType);
+            return SalesOrders.FindAll(so => SONumber == "" || so.SalesOrderNumber == SONumber);
+        }
+
+        public override void ClearInvoiceSummary()
+        {
+        }
+
+        public override TormeVex.Invoicing.InvoiceList GetInvoicesForSalesOrder(Guid QuoteID)
+        {
+            TormeVex.Invoicing.InvoiceList invoices = new TormeVex.Invoicing.InvoiceList();
+            invoices.AddRange(Invoices.Values.Where(i => i.QuoteID == QuoteID));
+            return invoices;
+        }
+
+        public override TormeVex.Invoicing.Invoice GetFullInvoice(Guid InvoiceID)
+        {
+            return Invoices[InvoiceID];
+        }
+
+        public override bool ServiceOrderLineInvoiceable(TormeVex.Invoicing.LIOrder Line, TormeVex.Invoicing.Invoice Invoice)
+        {
+            return false;
+        }
+
+        public List<TormeVex.ClientInfo> Clients = new List<TormeVex.ClientInfo>();
+        public List<TormeVex.Invoicing.Invoice> SavedInvoices = new List<TormeVex.Invoicing.Invoice>();
+
+        public override DataTable GetAllCreditMemoType()
+        {
+            DataTable types = Table("ID", "Name");
+            types.Rows.Add("1", "Damage");
+            return types;
+        }
+
+        public override List<TormeVex.ClientInfo> SearchForClients(string ClientNumber, string ClientName, string SalesOrder, Guid ClientID, SearchClientFilterType SearchType)
+        {
+            return Clients;
+        }
+
+        public override TormeVex.Invoicing.Invoice CreateNewCreditInvoiceForClient(Guid ClientID, string SalesOrder)
+        {
+            TormeVex.Invoicing.Invoice invoice = new TormeVex.Invoicing.Invoice { InvoiceID = Guid.NewGuid(), ClientID = ClientID, InvoiceDate = new DateTime(2026, 3, 2) };
+            invoice.CreditMemos.Add(new TormeVex.Invoicing.CreditMemoItem { CreditMemoID = 4, Description = "Damaged sash", OrderNumber = "SO-7", Amount = 25.5 });
+            invoice.CreditMemos.Add(new TormeVex.Invoicing.CreditMemoItem { CreditMemoID = 5, Description = "Late delivery", OrderNumber = "SO-9", Amount = 10 });
+            return invoice;
+        }
+
+        public override bool CheckDuplicateInvoiceNumber(string InvoiceNumber)
+        {
+            return false;
+        }
+
+        public override string CheckInvoiceIntegrationStatus(TormeVex.Invoicing.Invoice Invoice)
+        {
+            return string.Empty;
+        }
+
+        public override void SaveInvoice(TormeVex.Invoicing.Invoice Invoice, out SaveInvoiceResult Result, bool CheckNewerInvoice)
+        {
+            SavedInvoices.Add(Invoice);
+            Result = SaveInvoiceResult.Success;
+        }
+
+        public override void AddInvoiceToSummary(TormeVex.Invoicing.Invoice Invoice)
+        {
+        }
+
+        public override int GetNumberOfUninvoicedWorkOrders(string QuoteID)
+        {
+            return 0;
+        }
     }
 
     /// <summary>The main window's screens, each made and set up through its own Initialize, on data handed in.</summary>
@@ -622,6 +702,59 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(new[] { "Freight truck" }, list.Items.Cast<ListViewItem>().Select(i => i.Text));
             }
             Assert.Equal(new[] { "save ship method 2 Freight truck", "delete ship method 5" }, m_oData.Writes);
+        }
+
+        [Fact]
+        public void TheInvoicesScreenListsTheSalesOrdersASearchFindsAndBillsTheShippedUninvoicedUnitsOfTheFirstOnesInvoice()
+        {
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-7", ClientName = "Harbor Homes" };
+            m_oData.SalesOrders.Add(order);
+            m_oData.SalesOrders.Add(new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-8", ClientName = "Lakeside" });
+            TormeVex.Invoicing.Invoice invoice = new TormeVex.Invoicing.Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID, InvoiceNumber = "1001", InvoiceDate = new DateTime(2026, 3, 2) };
+            invoice.LineItems.Add(new TormeVex.Invoicing.LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 2, QuantityShipped = 2, DealerPrice = 50, DealerExtendedPrice = 100 });
+            invoice.LineItems.Add(new TormeVex.Invoicing.LIOrder { LineItemMasterNumber = 1, LineNumber = 2, Quantity = 3, QuantityShipped = 1, DealerPrice = 30, DealerExtendedPrice = 90 });
+            m_oData.Invoices.Add(invoice.InvoiceID, invoice);
+
+            Control screen = null;
+            List<string> said = MessageBoxCloser.Answer(() =>
+            {
+                screen = m_oWindow.OpenScreen("Invoicing/Invoices");
+                Find<Invoicing.InvoiceSearchControl>(screen, "invoiceSearchControl1").DoSearch();
+            }, dialog => DialogResult.OK);
+            Assert.Equal(new string[0], said);
+
+            DataGridView orders = Find<DataGridView>(screen, "dgvSalesOrders");
+            Assert.Equal(new object[] { "SO-7", "SO-8" }, orders.Rows.Cast<DataGridViewRow>().Select(r => r.Cells["chSONumber"].Value));
+            Assert.Contains("search sales orders FilterSalesOrderWithInvoice '' retrieve " + (int)RetrieveSalesOrderType.RetrieveAll, m_oData.Writes);
+            Assert.Equal("1001", Find<ComboBox>(screen, "cbInvoices").Text);
+            Assert.Equal("130", Find<TextBox>(screen, "txtSubTotal").Text);
+            Assert.Equal(130.ToString("N"), Find<TextBox>(screen, "txtTotalDue").Text);
+        }
+
+        [Fact]
+        public void ACreditInvoiceTakesTheClientsCreditsMovedOntoItAndIsRefusedWithoutAny()
+        {
+            m_oData.Clients.Add(new TormeVex.ClientInfo { ClientID = Guid.NewGuid(), ClientName = "Harbor Homes", ClientIntegrationID = "HH-1", IssueableCredits = 35.5 });
+            Control screen = m_oWindow.OpenScreen("Invoicing/Credit Invoices");
+            ListView clients = Find<ListView>(screen, "lvClients");
+            Assert.Equal(new[] { "Harbor Homes", "HH-1", "35.5" }, clients.Items[0].SubItems.Cast<ListViewItem.ListViewSubItem>().Select(i => i.Text));
+
+            clients.Items[0].Selected = true;
+            ListView available = Find<ListView>(screen, "lvAvailableCredits");
+            Assert.Equal(new[] { "Damaged sash", "Late delivery" }, available.Items.Cast<ListViewItem>().Select(i => i.Text));
+            Find<TextBox>(screen, "txbInvoiceNumber").Text = "CM-12";
+            ToolStripItem save = Find<ToolStrip>(screen, "adddelToolStrip").Items["btnSave"];
+            List<string> said = MessageBoxCloser.Answer(save.PerformClick, dialog => DialogResult.OK);
+            Assert.Equal(new[] { "Please add credits to invoice." }, said);
+            Assert.Empty(m_oData.SavedInvoices);
+
+            available.Items[0].Selected = true;
+            Find<Button>(screen, "btnAddToInvoice").PerformClick();
+            save.PerformClick();
+            TormeVex.Invoicing.Invoice saved = m_oData.SavedInvoices.Single();
+            Assert.Equal("CM-12", saved.InvoiceNumber);
+            Assert.Equal(-25.5, saved.GrandTotal);
+            Assert.Equal(new[] { 4 }, saved.CreditMemos.Cast<TormeVex.Invoicing.CreditMemoItem>().Select(m => m.CreditMemoID));
         }
     }
 }
