@@ -44,7 +44,7 @@ namespace WeltaRia.BusinessLogic
         /// </summary>
         public static void GetQuestionNames(MullOrientations Orientation, out string standardQuestion, out string customQuestion, ParadigmPlusAppConfig ConfiguratorConfig)
         {
-            if (Orientation == MullOrientations.HeightWise)
+            if (Orientation == MullOrientations.Horizontal)
             {
                 standardQuestion = ConfiguratorConfig.MullHeightQuestionName;
                 customQuestion = ConfiguratorConfig.MullCustomHeightQuestionName;

@@ -559,10 +559,6 @@ namespace TormeVex
         LinearFootageUnit,
         None,
         Configurable_WIP,
-        Standard = WindowAndDoor,
-        Manual = ManualLineType,
-        Charge = ChargeLine,
-        LinearFootage_LegacyClose = CancellationFee,
     }
 
     public enum ContactShippingRequiredField

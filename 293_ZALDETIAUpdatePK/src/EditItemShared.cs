@@ -181,7 +181,7 @@ namespace ZALDETIA.UpdatePK
 				lineEditSucceeded = false;
 				ZALDETIABox.Show(HelperClasses.Resources.Strings.PermissionDeniedYouDoNotHaveThisPKVersion, Strings.Error);
 			}
-			else if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Manual && !m_oAppObject.User.ValidateSecurity("CustomLineItem"))
+			else if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.ManualLineType && !m_oAppObject.User.ValidateSecurity("CustomLineItem"))
 			{
 				lineEditSucceeded = false;
 				ZALDETIABox.Show(HelperClasses.Resources.Strings.PermissionDenied, Strings.Error);
@@ -200,7 +200,7 @@ namespace ZALDETIA.UpdatePK
 				}
 
 			}
-			else if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Charge)
+			else if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.ChargeLine)
 			{
 				lineEditSucceeded = false;
 				ZALDETIABox.Show(HelperClasses.Resources.Strings.PermissionDenied, Strings.Error);
@@ -210,7 +210,7 @@ namespace ZALDETIA.UpdatePK
 				lineEditSucceeded = false;
 				ZALDETIABox.Show(Strings.YouCannotEditChargeLines, Strings.Error);
 			}
-			else if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.LinearFootage_LegacyClose)
+			else if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.CancellationFee)
 			{
 				lineEditSucceeded = false;
 				ZALDETIABox.Show(Strings.YouCanNotEditCancellationFees, Strings.Error);
@@ -248,7 +248,7 @@ namespace ZALDETIA.UpdatePK
 				// Only the first line is inspected. The loop always breaks after one pass.
 				foreach (clsLineItem lItem in lim.LineItems)
 				{
-					if (lItem.Deleted || lItem.Canceled == CanceledStatus.Yes)
+					if (lItem.Deleted || lItem.Canceled == CanceledStatus.Canceled)
 					{
 						emptyLine = true;
 						break;
@@ -980,7 +980,7 @@ namespace ZALDETIA.UpdatePK
 			// canceled.
 			foreach(clsLineItem lItem in lim.LineItems)
 			{
-				if(!lItem.Deleted && lItem.Canceled != CanceledStatus.Yes)
+				if(!lItem.Deleted && lItem.Canceled != CanceledStatus.Canceled)
 				{
 					if (lItem.MaximumQtyEnabled)
 					{
@@ -1649,7 +1649,7 @@ namespace ZALDETIA.UpdatePK
 						}
 						var configTypeForLine = line.ConfiguratorType;
 						line.PriceAdjustmentFactor = quote.PriceAdjustmentFactor;
-						if (configTypeForLine == ConfiguratorTypes.Standard)
+						if (configTypeForLine == ConfiguratorTypes.WindowAndDoor)
 						{
 							line.SetWindowAndDoorConfiguratorUnitOfMeasure();
 						}
@@ -1872,7 +1872,7 @@ namespace ZALDETIA.UpdatePK
             LineItemMasterRelatedParams desiredLimParams = new LineItemMasterRelatedParams(m_oAppObject, quote, line);
 			// Contract adjustments and return lines may be deleted even when locked or missing
 			// their PK. For other lines, a missing PK can be allowed by a hook.
-			if (line.ContractAdjustment == false && line.ReturnLIM == ReturnLIMTypes.NotReturnLIM)
+			if (line.ContractAdjustment == false && line.ReturnLIM == ReturnLIMTypes.NONE)
 			{
 				if (line.IsLocked || line.MissingPK)
 				{
@@ -1888,12 +1888,12 @@ namespace ZALDETIA.UpdatePK
                     }
 				}
 			}
-			if (line.LineItems.Count > 0 && ((clsLineItem)line.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Manual && !m_oAppObject.User.ValidateSecurity("CustomLineItem"))
+			if (line.LineItems.Count > 0 && ((clsLineItem)line.LineItems[0]).ConfiguratorType == ConfiguratorTypes.ManualLineType && !m_oAppObject.User.ValidateSecurity("CustomLineItem"))
 			{
 				ZALDETIABox.Show(HelperClasses.Resources.Strings.PermissionDenied, Strings.DeleteLineCaption);
 				return ;
 			}
-			else if (line.LineItems.Count > 0 && (((clsLineItem)line.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Install || ((clsLineItem)line.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Charge))
+			else if (line.LineItems.Count > 0 && (((clsLineItem)line.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Install || ((clsLineItem)line.LineItems[0]).ConfiguratorType == ConfiguratorTypes.ChargeLine))
 			{
 				ZALDETIABox.Show(HelperClasses.Resources.Strings.PermissionDenied, Strings.DeleteLineCaption);
 				return ;
@@ -2004,7 +2004,7 @@ namespace ZALDETIA.UpdatePK
 									}
 									if (!sourceLineStillByReturn)
 									{
-										oLIM.ReturnLIM = ReturnLIMTypes.NotReturnLIM;
+										oLIM.ReturnLIM = ReturnLIMTypes.NONE;
 									}
 								}
 							}
@@ -2142,7 +2142,7 @@ namespace ZALDETIA.UpdatePK
 		{
 			string captionText;
 			var confirmationPrompt = LineItemMasterHelper.GetCancelConfirmationPrompt(line, m_oAppObject,
-				cancelledStatus == CanceledStatus.Yes, out captionText);
+				cancelledStatus == CanceledStatus.Canceled, out captionText);
 			// The confirmation is asked only when the UI is not suppressed. Declining changes
 			// nothing.
 			if (!suppressUI && MessageBox.Show(confirmationPrompt, captionText, MessageBoxButtons.YesNo,
@@ -2190,7 +2190,7 @@ namespace ZALDETIA.UpdatePK
 				var canceledProdLine = false;
 				foreach (clsLineItem lineItem in line.LineItems)
 				{
-					if (lineItem.Canceled == CanceledStatus.Yes && lineItem.ConfiguratorType == ConfiguratorTypes.ServiceOrder)
+					if (lineItem.Canceled == CanceledStatus.Canceled && lineItem.ConfiguratorType == ConfiguratorTypes.ServiceOrder)
 					{
 						canceledProdLine = true;
 						break;
@@ -2503,7 +2503,7 @@ namespace ZALDETIA.UpdatePK
 						newLine.CustomerListPrice = dialog.Amount;
 						newLine.CustomerExtendedPrice = dialog.Amount;
 						newLine.ListPrice = dialog.Amount;
-						newLine.ConfiguratorType = ConfiguratorTypes.LinearFootage_LegacyClose;
+						newLine.ConfiguratorType = ConfiguratorTypes.CancellationFee;
 						newLine.Description = "Cancellation Fee for line " + limNumber;
 						// Number -1 is a placeholder. Renumbering below happens only for quotes
 						// never ordered and never booked; otherwise the fee LIM keeps the number
@@ -2563,7 +2563,7 @@ namespace ZALDETIA.UpdatePK
 					{
 						if (m_oAppObject.AppConfig.EnableLineItemZeroQtyCancel && cancelLineEnabled)
 						{
-							valueToRetU = SetLineCancelledStatusPrivate(quote, oLIM, CanceledStatus.Yes, false, false, results);	
+							valueToRetU = SetLineCancelledStatusPrivate(quote, oLIM, CanceledStatus.Canceled, false, false, results);	
 						}
 						else
 						{
@@ -2879,7 +2879,7 @@ tempLINew.LineItems[0].SpecialOrderUnit == true)
 			var isOutOfDate = false;
 			// Only standard configurator lines that are not locked and have their PK are checked.
 			// The assessment PK is checked before the line's own.
-			if (!line.IsLocked && !line.MissingPK && latestVersion.ConfiguratorType == (int) ConfiguratorTypes.Standard)
+			if (!line.IsLocked && !line.MissingPK && latestVersion.ConfiguratorType == (int) ConfiguratorTypes.WindowAndDoor)
 			{
 				if (line.TouchQuote.HasAssessmentUnitConfiguration())
 				{

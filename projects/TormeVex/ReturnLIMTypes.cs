@@ -4,7 +4,6 @@ namespace TormeVex
     {
         NONE,
         ReturnLIM,
-        NotReturnLIM = NONE,
 
     }
 }

@@ -16,8 +16,6 @@ namespace WeltaRia
         Parallel,
         pkOrientationHorizontal,
         VerticalMull,
-        NONE_SET,
-        // A horizontal mull's size is a height.
-        HeightWise = Horizontal
+        NONE_SET
     }
 }

@@ -33,7 +33,7 @@ namespace ZALDETIA.UpdatePK.Tests
         private static clsLineItemMaster Line(int number, float quantity)
         {
             var line = new clsLineItemMaster(number) { Quantity = quantity };
-            line.LineItems.Add(new clsLineItem { Quantity = quantity * 2, Multiplier = 2, ConfiguratorType = ConfiguratorTypes.Standard });
+            line.LineItems.Add(new clsLineItem { Quantity = quantity * 2, Multiplier = 2, ConfiguratorType = ConfiguratorTypes.WindowAndDoor });
             return line;
         }
 

@@ -12,7 +12,7 @@ namespace TormeVex.NameValue
         {
             foreach (clsLineItem item in line.GetAllLineItems())
             {
-                bool userEntered = item.ConfiguratorType == ConfiguratorTypes.Manual || item.ConfiguratorType == ConfiguratorTypes.CustomLineItem;
+                bool userEntered = item.ConfiguratorType == ConfiguratorTypes.ManualLineType || item.ConfiguratorType == ConfiguratorTypes.CustomLineItem;
                 if (!item.Discountable || item.OverrideCustomerPrice || (userEntered && !discountUserEnteredParts))
                     continue;
                 item.CustomerPrice = item.CustomerListPrice * (1 - customerDiscount / 100.0);

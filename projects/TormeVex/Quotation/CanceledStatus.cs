@@ -6,7 +6,6 @@ namespace TormeVex.Quotation
         Active,
         Canceled,
         Line,
-        None,
-        Yes = Canceled,
+        None
     }
 }

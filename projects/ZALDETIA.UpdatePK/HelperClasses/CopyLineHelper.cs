@@ -112,7 +112,7 @@ namespace ZALDETIA.HelperClasses
         /// </summary>
         public static bool CheckCanceledLinesForActiveAppointments(clsQuotation quote, CanceledStatus status, clsApplicationObject appObject, System.Collections.Generic.List<clsLineItemMaster> linesWithActiveAppointments, bool canceledServiceLine)
         {
-            if (status != CanceledStatus.Yes || !canceledServiceLine || appObject.RemoteDataAccessSQL == null)
+            if (status != CanceledStatus.Canceled || !canceledServiceLine || appObject.RemoteDataAccessSQL == null)
                 return false;
             var appointments = appObject.RemoteDataAccessSQL.GetAppointmentsForQuote(quote.QuotationID);
             if (appointments == null || appointments.Count == 0)

@@ -25,7 +25,7 @@ namespace ZALDETIA.HelperClasses
 
         public static bool IsChargeLineFromAnotherOrganization(clsLineItemMaster line, clsApplicationObject appObject)
         {
-            return line.LineItems.Count > 0 && line.LineItems[0].ConfiguratorType == ConfiguratorTypes.Charge && line.CreatedByInternalUser != appObject.User.Manufacturer;
+            return line.LineItems.Count > 0 && line.LineItems[0].ConfiguratorType == ConfiguratorTypes.ChargeLine && line.CreatedByInternalUser != appObject.User.Manufacturer;
         }
 
         /// <summary>Removes the line from the quote, renumbering the rest when asked.</summary>
@@ -50,7 +50,7 @@ namespace ZALDETIA.HelperClasses
                 parameters.FailureMessage = "The line is locked.";
                 return false;
             }
-            CanceledStatus status = parameters.CancelledStatus == CanceledStatus.Yes ? CanceledStatus.Canceled : CanceledStatus.Active;
+            CanceledStatus status = parameters.CancelledStatus == CanceledStatus.Canceled ? CanceledStatus.Canceled : CanceledStatus.Active;
             foreach (clsLineItem line in parameters.LIM.GetAllLineItems())
                 line.Canceled = status;
             return true;
