@@ -43,6 +43,8 @@ namespace WeltaRia.ClientApplication
             if (bQuiet)
                 return 0;
 
+            // The client's performance records, which Form1 and the line edit (293) write unguarded.
+            TormeVex.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject = new TormeVex.PerformanceData.AddPerformanceData();
             Application.EnableVisualStyles();
             Form1 oForm = new Form1(oAppObject, oProgrammingPoints);
             oProgrammingPoints.AfterLaunchBraberen(new AfterLaunchBraberenInfo(oAppObject));
