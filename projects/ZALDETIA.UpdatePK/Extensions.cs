@@ -5,14 +5,9 @@ using TormeVex.Quotation;
 
 namespace ZALDETIA.UpdatePK
 {
-    /// <summary>The data-access and list calls EditItemShared makes in a form their types don't hold: handed on to the server's data access and the list's own search.</summary>
+    /// <summary>The data-access calls EditItemShared makes in a form their types don't hold: handed on to the server's data access.</summary>
     internal static class Extensions
     {
-        public static clsLineItemMaster GetLineItemMaster(this List<clsLineItemMaster> lines, Guid lineItemMasterID)
-        {
-            return lines.Find(line => line.LineItemMasterID == lineItemMasterID);
-        }
-
         /// <summary>The server's order types (none without the server's data access).</summary>
         public static List<OrderType> GetOrderTypes(this ZALDETIA.IDataAccess.IDataAccess dataAccess)
         {

@@ -79,7 +79,7 @@ namespace TormeVex.Quotation
         /// <summary>The quote's workflow, once one is started.</summary>
         public QuoteWFInfo QuoteWFInfo { get; set; }
 
-        public List<clsLineItemMaster> LineItemMasters { get; } = new List<clsLineItemMaster>();
+        public LineItemMasterList LineItemMasters { get; } = new LineItemMasterList();
         public QuoteAttachmentList QuoteAttachments { get; } = new QuoteAttachmentList();
         public QuoteRelationShipList ParentQuotes { get; set; } = new QuoteRelationShipList();
         public QuoteRelationShipList ChildQuotes { get; set; } = new QuoteRelationShipList();
@@ -106,7 +106,7 @@ namespace TormeVex.Quotation
         /// <summary>The line with this ID, or null when the quote has none.</summary>
         public clsLineItemMaster GetLineItemMaster(Guid lineItemMasterID)
         {
-            return LineItemMasters.Find(master => master.LineItemMasterID == lineItemMasterID);
+            return LineItemMasters.GetLineItemMaster(lineItemMasterID);
         }
 
         /// <summary>The quote's lines, in order.</summary>
