@@ -3,9 +3,10 @@ using System.Collections.Generic;
 using System.Linq;
 using TormeVex.Preferences;
 using TormeVex.Quotation;
+using WeltaRia;
 using ZALDETIA.ApplicationObject;
 
-namespace WeltaRia
+namespace ZALDETIA.GlobalChanges
 {
     /// <summary>Starts the tracking of a configurator session's changes and applies them after a successful edit.</summary>
     public static class UserConfigurationChangesSessionData
