@@ -4,7 +4,7 @@ using System.Drawing;
 namespace WeltaRia.Data
 {
     /// <summary>A node of the product tree: a category, retail group or window set, with its children.</summary>
-    public class TreeNode
+    public partial class TreeNode
     {
         public int ID { get; set; }
         public int BrandID { get; set; }
