@@ -83,5 +83,7 @@ namespace WeltaRia.BusinessLogic.Resources
         public static string Yes { get { return ResourceManager.GetString("Yes"); } }
 
         public static string CannotDeleteTheOnlyUnit { get { return ResourceManager.GetString("CannotDeleteTheOnlyUnit"); } }
+
+        public static string AssessmentAnswerNotApplied { get { return ResourceManager.GetString("AssessmentAnswerNotApplied"); } }
     }
 }

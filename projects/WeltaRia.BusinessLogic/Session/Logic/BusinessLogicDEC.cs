@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Xml.Linq;
+using TormeVex;
 using WeltaRia.Data;
 using ZALDETIA.User;
 
@@ -156,6 +157,143 @@ namespace WeltaRia.BusinessLogic
                 root.Add(unitElement);
             }
             return root.ToString(SaveOptions.DisableFormatting);
+        }
+
+        /// <summary>
+        /// Between product selection and the DEC a new line's group takes what it starts with: the
+        /// assessment's answers (building from an assessment), the brand's active preferences (not
+        /// for a favorite, which brings its own answers), the customer's line defaults, and the
+        /// special order the settings give new units. The counts of window and grille preferences
+        /// used grow by those applied; an assessment answer the new unit has no place for comes
+        /// back as a message.
+        /// </summary>
+        public static void BetweenInitialProductSelectionAndDEC(AWindowGroup windowGroup, AWindowGroup assessment, out LimitationList limitations,
+            bool specialOrderUnitByDefault, ref int windowPreferencesUsed, ref int grillePreferencesUsed, NomenclatureRoles nomenclatureRole,
+            GlobalChangeList moreLineDefaults, GlobalChangeList preferences, bool applyingFavorite)
+        {
+            limitations = new LimitationList();
+            var windows = windowGroup.GetAllWindows().Cast<AWindow>().ToList();
+
+            if (assessment != null)
+            {
+                var assessed = assessment.GetAllWindows().Cast<AWindow>().ToList();
+                for (var i = 0; i < windows.Count && i < assessed.Count; i++)
+                {
+                    foreach (var source in Questions(assessed[i]).Where(q => q.CurrentAnswer != null))
+                    {
+                        var target = Questions(windows[i]).FirstOrDefault(q => SameName(q.BackendName, source.BackendName));
+                        if (target != null && target.Answers.Any(a => a.BackendName == source.CurrentAnswer.BackendName))
+                        {
+                            windows[i].TrackQuestionChange(target, source.CurrentAnswer.BackendName, AnsweredBy.Code);
+                        }
+                        else
+                        {
+                            limitations.Add(new Limitations
+                            {
+                                LimitationLevel = LimitationLevels.Note, LimitationType = LimitationTypes.Window, ReferenceToSource = windows[i],
+                                Message = string.Format(Resources.Strings.AssessmentAnswerNotApplied, source.BackendName, source.CurrentAnswer.BackendName)
+                            });
+                        }
+                    }
+                }
+            }
+
+            var brandID = windowGroup.DataAccess.CurrentBrandID;
+            if (!applyingFavorite && preferences != null)
+            {
+                foreach (var preference in preferences.Where(p => p.BrandID == brandID && p.TreatAsPreference && p.PreferenceIsActive))
+                {
+                    foreach (var window in windows)
+                    {
+                        if (ApplyChange(window, preference, AnsweredBy.Preferences))
+                        {
+                            if (window.GrilleQuestionGroup != null && window.GrilleQuestionGroup.GrilleQuestions.Any(g => SameName(g.BackendName, preference.Name)))
+                                grillePreferencesUsed++;
+                            else
+                                windowPreferencesUsed++;
+                        }
+                    }
+                }
+            }
+
+            if (moreLineDefaults != null)
+            {
+                foreach (var lineDefault in moreLineDefaults)
+                {
+                    foreach (var window in windows)
+                    {
+                        ApplyChange(window, lineDefault, AnsweredBy.GlobalChanges);
+                    }
+                }
+            }
+
+            if (specialOrderUnitByDefault)
+            {
+                foreach (var unit in windowGroup.mullWindowGroups.Where(m => m.CommonDLL != null))
+                {
+                    unit.CommonDLL.CustomProcess = true;
+                }
+            }
+        }
+
+        /// <summary>A change answers the window's question of its name when that question is unanswered (and the change says so) or holds one of the answers it replaces.</summary>
+        private static bool ApplyChange(AWindow window, GlobalChange change, AnsweredBy answeredBy)
+        {
+            var question = Questions(window).FirstOrDefault(q => SameName(q.BackendName, change.Name));
+            if (question == null)
+            {
+                return false;
+            }
+
+            var unanswered = question.AnsweredBy == AnsweredBy.UnAnswered || (question.CurrentAnswer == null && string.IsNullOrEmpty(question.CurrentStringValue));
+            var matches = unanswered ? change.MatchUnanswered
+                                     : change.MatchValues != null && question.CurrentAnswer != null && change.MatchValues.Contains(question.CurrentAnswer.BackendName);
+            var value = question.Answers.Any(a => a.BackendName == change.ReplacementValue) || string.IsNullOrEmpty(change.ReplacementAnswerValue)
+                ? change.ReplacementValue : change.ReplacementAnswerValue;
+            if (!matches || string.IsNullOrEmpty(value))
+            {
+                return false;
+            }
+
+            window.TrackQuestionChange(question, value, answeredBy);
+            return true;
+        }
+
+        private static IEnumerable<Question> Questions(AWindow window)
+        {
+            return window.QuestionGroups == null ? Enumerable.Empty<Question>() : window.QuestionGroups.SelectMany(g => g.Questions);
+        }
+
+        private static bool SameName(string a, string b)
+        {
+            return a != null && b != null && string.Equals(a.Trim(), b.Trim(), StringComparison.OrdinalIgnoreCase);
+        }
+
+        /// <summary>
+        /// What a mull-and-copy copies from the selection: the whole selected window set when all
+        /// its windows are selected or it is a single (even with its window not selected), else the
+        /// one window selected in it; with neither, both are null.
+        /// </summary>
+        public static void GetUnitToCopyFromCurrentSelection(AWindowset selectedWindowset, List<Guid> selectedWindowIDs, AWindowGroup windowGroup,
+            out AWindowset windowsetToCopy, out AWindow windowToCopy)
+        {
+            windowsetToCopy = null;
+            windowToCopy = null;
+            if (selectedWindowset == null)
+            {
+                return;
+            }
+
+            var windows = selectedWindowset.Windows.Cast<AWindow>().ToList();
+            var selected = windows.Where(w => selectedWindowIDs != null && selectedWindowIDs.Contains(w.ID)).ToList();
+            if (windows.Count == 1 || selected.Count == windows.Count)
+            {
+                windowsetToCopy = selectedWindowset;
+            }
+            else if (selected.Count == 1)
+            {
+                windowToCopy = selected[0];
+            }
         }
     }
 }
