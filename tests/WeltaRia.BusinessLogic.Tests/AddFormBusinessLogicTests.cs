@@ -42,5 +42,24 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Empty(replacement.LeftMulls);
             Assert.Empty(group.mulls);
         }
+
+        [Fact]
+        public void ACanceledStackingTakesTheNewUnitBackOutAndOnlyCustomAlignmentTakesStackingPoints()
+        {
+            var logic = new AddFormBusinessLogic(null, null, true);
+            AWindowGroup group = new WindowGroup();
+            var lower = new Windowset();
+            var added = new Windowset { StackingType = StackingTypes.MatchLowerUnit };
+            logic.RunLogicForWindowSetAdd(out _, ref group, lower, EUnitType.Custom, null, Guid.Empty, null);
+            logic.RunLogicForWindowSetAdd(out _, ref group, added, EUnitType.Custom, null, Guid.Empty, null);
+            var parameters = new SideBySideStackingParams(group, added, new MullingSiteList(), false);
+
+            Assert.False(logic.PerformSideBySideStackCheckCustom(parameters));
+            added.StackingType = StackingTypes.CustomAlignment;
+            Assert.True(logic.PerformSideBySideStackCheckCustom(parameters));
+
+            logic.PerformUserCanceledSideBySideStack(parameters);
+            Assert.Equal(new AWindowset[] { lower }, group.WindowSets);
+        }
     }
 }

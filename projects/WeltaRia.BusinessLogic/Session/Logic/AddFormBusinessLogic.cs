@@ -87,5 +87,21 @@ namespace WeltaRia.BusinessLogic
             newWindowset.ParentWindowGroup = windowGroup;
             windowGroup.WindowSets.Insert(windowsetIndex, newWindowset);
         }
+
+        /// <summary>A new unit stacked with custom alignment is placed on stacking points the user picks.</summary>
+        public bool PerformSideBySideStackCheckCustom(SideBySideStackingParams parameters)
+        {
+            return parameters.BeforeStackingRulesDisplayed.StackingType == StackingTypes.CustomAlignment;
+        }
+
+        /// <summary>A stacking the user cancels takes the new unit, and its mulls, back out of the group.</summary>
+        public void PerformUserCanceledSideBySideStack(SideBySideStackingParams parameters)
+        {
+            var windowGroup = parameters.BeforeStackingRulesDisplayed.WindowGroup;
+            if (windowGroup.WindowSets.Contains(parameters.NewWindowset))
+            {
+                BusinessLogicDEC.DeleteUnit(windowGroup, parameters.NewWindowset);
+            }
+        }
     }
 }
