@@ -1,5 +1,6 @@
 using System;
 using WeltaRia.ProgrammingPoints;
+using ZALDETIA.CustomUIFramework.Events;
 
 namespace WeltaRia.ClientApplication.CustomUI
 {
@@ -13,6 +14,16 @@ namespace WeltaRia.ClientApplication.CustomUI
 
     /// <summary>A custom region asks the client to redisplay the quote on screen.</summary>
     public class RefreshQuoteDisplayFromCustomRegionEventArgs : EventArgs
+    {
+    }
+
+    /// <summary>Published by a custom region on the custom UI's global events; Form1 runs the suggestion's action.</summary>
+    public class SuggestionTriggeredActionFromCustomRegionEvent : CustomUIEvent<SuggestionTriggeredActionFromCustomRegionEventArgs>
+    {
+    }
+
+    /// <summary>Published by a custom region on the custom UI's global events; Form1 redisplays the current quote.</summary>
+    public class RefreshQuoteDisplayFromCustomRegionEvent : CustomUIEvent<RefreshQuoteDisplayFromCustomRegionEventArgs>
     {
     }
 }

@@ -6,6 +6,8 @@ using TormeVex.Quotation;
 using WeltaRia.BraberenResources;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.ApplicationObject;
+using ZALDETIA.CustomUIFramework;
+using WeltaRia.ClientApplication.CustomUI;
 
 namespace WeltaRia.ClientApplication
 {
@@ -36,6 +38,13 @@ namespace WeltaRia.ClientApplication
             m_oProgrammingPoints = ProgrammingPoints;
             oSQO = new SimpleQuoteOperations(AppObject);
             InitializeComponent();
+            // The customer's custom regions ask the client to act through the custom UI's global events.
+            ABootstrapper oCustomUI = m_oProgrammingPoints.GetCustomUIFrameworkInstance();
+            if (oCustomUI != null)
+            {
+                oCustomUI.GlobalEventAggregator.GetEvent<SuggestionTriggeredActionFromCustomRegionEvent>().Subscribe(OnSuggestionTriggeredActionEventFromCustomUI);
+                oCustomUI.GlobalEventAggregator.GetEvent<RefreshQuoteDisplayFromCustomRegionEvent>().Subscribe(OnRefreshQuoteDisplayFromCustomUI);
+            }
             if (AppObject.AppConfig.AllowUsageAsVendorSystem)
             {
                 m_oVendorHost = new VendorRemoteHost(AppObject, LoginState.Authenticated, m_oProgrammingPoints);

@@ -29,7 +29,6 @@ namespace WeltaRia.ExtraPricing { }
 namespace WeltaRia.ExportManager.Quote.QuoteExcel { }
 namespace WeltaRia.DealerVendor.ClassProcess { }
 namespace ZALDETIA.DataAccess { }
-namespace ZALDETIA.CustomUIFramework.Events { }
 namespace WeltaRia.ClientApplication.CallOldParadigm { }
 namespace TormeVex.CallOldParadigm { }
 namespace WeltaRia.AutoloaderApp.AutoLoaderClass { }
