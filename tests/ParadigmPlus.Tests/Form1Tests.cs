@@ -8,6 +8,8 @@ using Moq;
 using TormeVex;
 using TormeVex.Quotation;
 using WeltaRia.ClientApplication;
+using WeltaRia.ClientApplication.CustomUI;
+using WeltaRia.ProgrammingPoints;
 using Xunit;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
@@ -21,6 +23,7 @@ namespace ParadigmPlus.Tests
         readonly ProgramTests m_oClientFolder = new ProgramTests();
         readonly clsApplicationObject m_oAppObject;
         readonly Form1 m_oForm;
+        readonly AProgrammingPoints m_oProgrammingPoints;
 
         public Form1Tests()
         {
@@ -29,7 +32,8 @@ namespace ParadigmPlus.Tests
             System.IO.File.WriteAllText(sConfig, System.IO.File.ReadAllText(sConfig).Replace("AllowUsageAsVendorSystem=\"true\"", ""));
             LoginState eState;
             m_oAppObject = Program.SignIn(new clsApplicationConfiguration(null), "demo", "s3cret", out eState);
-            m_oForm = new Form1(m_oAppObject, Program.LoadProgrammingPoints(m_oAppObject.AppConfig));
+            m_oProgrammingPoints = Program.LoadProgrammingPoints(m_oAppObject.AppConfig);
+            m_oForm = new Form1(m_oAppObject, m_oProgrammingPoints);
             m_oForm.Show();
         }
 
@@ -102,6 +106,22 @@ namespace ParadigmPlus.Tests
                 Assert.Equal(QuoteStatus.eDeleted, m_oAppObject.LocalDataAccess.GetQuoteLimitedInfo(gID, false).Status);
                 Assert.Equal(LocalQuoteDirtyBit.Changed, m_oAppObject.LocalDataAccess.GetQuoteDirtyBit(gID));
             }
+        }
+
+        [Fact]
+        public void ASuggestionFromACustomRegionRunsTheProgrammingPointOnTheQuote()
+        {
+            clsQuotation oQuote = SaveQuote(QuoteStatus.Open);
+            var oEvent = m_oProgrammingPoints.GetCustomUIFrameworkInstance().GlobalEventAggregator.GetEvent<SuggestionTriggeredActionFromCustomRegionEvent>();
+            var oArgs = new SuggestionTriggeredActionFromCustomRegionEventArgs { OriginalQuoteID = oQuote.QuotationID, SuggestionInformation = new SuggestionInformation() };
+            oEvent.Publish(oArgs);
+            Assert.True(oArgs.Result);
+            Assert.Equal(oQuote.QuotationID, LaunchRecorder.SuggestionQuote);
+
+            // The programming point's refusal is the region's result.
+            oArgs = new SuggestionTriggeredActionFromCustomRegionEventArgs { OriginalQuoteID = oQuote.QuotationID };
+            oEvent.Publish(oArgs);
+            Assert.False(oArgs.Result);
         }
 
         [Fact]

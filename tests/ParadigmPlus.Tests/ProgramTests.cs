@@ -12,6 +12,7 @@ using WeltaRia.ProgrammingPoints;
 using Xunit;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
+using ZALDETIA.CustomUIFramework;
 
 [assembly: CollectionBehavior(DisableTestParallelization = true)]
 
@@ -139,11 +140,32 @@ namespace ParadigmPlus.Tests
         }
     }
 
-    /// <summary>The programming points the configuration names: they keep who was signed in at launch.</summary>
+    /// <summary>
+    /// The programming points the configuration names: they keep who was signed in at launch and
+    /// the quote a suggestion's action ran on; their custom UI is 044's.
+    /// </summary>
     public class LaunchRecorder : AProgrammingPoints
     {
         public static Guid SignedInUser;
         public static string Security;
+        public static Guid SuggestionQuote;
+        ABootstrapper m_oCustomUI;
+
+        public override ABootstrapper GetCustomUIFrameworkInstance()
+        {
+            if (m_oCustomUI == null)
+            {
+                m_oCustomUI = new GarvaFen.CustomBootstrapper();
+                m_oCustomUI.Initialize();
+            }
+            return m_oCustomUI;
+        }
+
+        public override bool SuggestionTriggeredAction(SuggestionTriggeredActionParameters parameters)
+        {
+            SuggestionQuote = parameters.Quote.QuotationID;
+            return parameters.SuggestionInformation != null;
+        }
 
         public override void BeforeLaunchBraberen(BeforeLaunchBraberenInfo launchInfo)
         {
