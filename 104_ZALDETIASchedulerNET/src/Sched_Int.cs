@@ -114,6 +114,7 @@ namespace ZALDETIA.SchedulerNET
         LoadAll = 0,
         RemoveFromShipment = 1,
         MoveToShipment = 2,
+        DONOTHING = 3,
     }
 
     /// <summary>

@@ -104,7 +104,7 @@ namespace ZALDETIA.SchedulerNET
             return Open(BraberenConnectionString);
         }
 
-        public SqlConnection GetFENMEROConn()
+        public virtual SqlConnection GetFENMEROConn()
         {
             return Open(FENMEROConnectionString);
         }

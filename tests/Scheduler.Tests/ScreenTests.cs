@@ -402,6 +402,48 @@ namespace ZALDETIA.SchedulerNET.Tests
         {
             return 0;
         }
+
+        public DataTable ShipmentWorkOrders = Table("WorkOrderID", "WONumber", "ContainerCode", "LineItemID", "ConfiguratorType", "IsLoaded", "CreditHold");
+
+        public override System.Data.SqlClient.SqlConnection GetFENMEROConn()
+        {
+            return new System.Data.SqlClient.SqlConnection();
+        }
+
+        public override ScanPreferencesList LoadPreferencesScanning(ScanPreferencesEnum Form)
+        {
+            return new ScanPreferencesList { ScanPreferencesEnum = Form };
+        }
+
+        public override ShipmentList GetShipments(ShipmentStatus[] Statuses)
+        {
+            return new ShipmentList { new Shipment { ID = 8, ShipmentNumber = 12, Name = "North route" } };
+        }
+
+        public override DataTable GetShipmentWorkOrders(Shipment Shipment)
+        {
+            return ShipmentWorkOrders.Copy();
+        }
+
+        public override DateTime GetServerTime(System.Data.SqlClient.SqlConnection Connection)
+        {
+            return new DateTime(2026, 3, 2);
+        }
+
+        public override void UpdateWOLoadStatus(int WorkOrderID, bool IsLoaded, TormeVex.ConfiguratorTypes ConfiguratorType, DateTime ActualCompletedDate, int ShipmentID, System.Data.SqlClient.SqlConnection Connection)
+        {
+            Writes.Add("load work order " + WorkOrderID + " on shipment " + ShipmentID);
+            ShipmentWorkOrders.Select("WorkOrderID = '" + WorkOrderID + "'")[0]["IsLoaded"] = IsLoaded ? 1 : 0;
+        }
+
+        public override void AddScanningHistoryUpdateLoadStatus(string Action, string ActionDetail, string TableName, int RecordID, bool OldStatus, bool NewStatus, System.Data.SqlClient.SqlConnection Connection)
+        {
+        }
+
+        public override int UpdateShipmentStatus(System.Data.SqlClient.SqlConnection Connection, int ShipmentID)
+        {
+            return (int)(ShipmentWorkOrders.Select("IsLoaded = '0'").Length == 0 ? ShipmentStatus.Loaded : ShipmentStatus.PartiallyLoaded);
+        }
     }
 
     /// <summary>The main window's screens, each made and set up through its own Initialize, on data handed in.</summary>
@@ -642,6 +684,30 @@ namespace ZALDETIA.SchedulerNET.Tests
                 scan("PO-78");
                 Assert.Equal("PO is not approved and can not be received", Find<Label>(receive, "lblFormStatus").Text);
                 Assert.Equal(Color.Red, Find<Panel>(receive, "panelFormStatus").BackColor);
+            }
+        }
+
+        [Fact]
+        public void AWorkOrderScannedOntoItsShipmentIsLoadedOnceAndOneNotPlannedOrMalformedIsRefused()
+        {
+            m_oData.ShipmentWorkOrders.Rows.Add(501, "1001 1 of 2", "", Guid.NewGuid(), 0, 0, 0);
+            m_oData.ShipmentWorkOrders.Rows.Add(502, "1001 2 of 2", "", Guid.NewGuid(), 0, 1, 0);
+
+            using (Form load = (Form)m_oWindow.OpenScreen("Bar Coding/Load Work Order To Shipment"))
+            {
+                Find<ComboBox>(load, "cbShipments").SelectedIndex = 0;
+                Scan(load, "1001");
+                Assert.Equal("Work Order # 1001 has been loaded to shipment 12.", Find<Label>(load, "lblScanStatus").Text);
+                Assert.Equal(new[] { "load work order 501 on shipment 8" }, m_oData.Writes);
+                Assert.Equal("Loaded", Find<Label>(load, "lblShipmentStatus").Text);
+
+                Scan(load, "1001");
+                Assert.Equal("Work Order # 1001 already loaded.", Find<Label>(load, "lblScanStatus").Text);
+                Scan(load, "2002");
+                Assert.Equal("Work Order #2002 not planned for this shipment.", Find<Label>(load, "lblScanStatus").Text);
+                Scan(load, "10x1");
+                Assert.Equal("Invalid input: 10x1", Find<Label>(load, "lblScanStatus").Text);
+                Assert.Single(m_oData.Writes);
             }
         }
 

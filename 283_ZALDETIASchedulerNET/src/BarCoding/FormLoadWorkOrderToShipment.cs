@@ -332,24 +332,24 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 
 			switch(m_oConfig.ScanAssemblyToShipmentLoadChildAssembliesVisibility)
 			{
-				case ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.AlwaysUncheckable:
+				case ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.Locked:
 					cbLoadChildAssemblies.Visible = true;
 					cbLoadChildAssemblies.Enabled = false;
 					break;
-				case ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.SelectedCheckable:
+				case ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.Visible:
 					cbLoadChildAssemblies.Visible = true;
 					cbLoadChildAssemblies.Enabled = true;
 					break;
-				case ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.AlwaysHidden:
+				case ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.Hidden:
 					cbLoadChildAssemblies.Visible = false;
 					break;
 			}
 			switch(m_oConfig.ScanAssemblyToShipmentLoadChildDefault)
 			{
-				case ScanAssemblyToShipmentLoadChildDefaultValues.LoadChildren:
+				case ScanAssemblyToShipmentLoadChildDefaultValues.Checked:
 					cbLoadChildAssemblies.CheckState = CheckState.Checked;
 					break;
-				case ScanAssemblyToShipmentLoadChildDefaultValues.DoNotLoadChildren:
+				case ScanAssemblyToShipmentLoadChildDefaultValues.Unchecked:
 					cbLoadChildAssemblies.CheckState = CheckState.Unchecked;
 					break;
 			}
@@ -380,8 +380,8 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 		{
 			cbShipments.Items.Clear();
 			cbShipmentsName.Items.Clear();
-			// Only completed, loaded and open shipments can be chosen for scanning.
-			ShipmentStatus [] scanShipments = {ShipmentStatus.Completed, ShipmentStatus.Loaded, ShipmentStatus.Open};
+			// Only partially loaded, loaded and not loaded shipments can be chosen for scanning.
+			ShipmentStatus [] scanShipments = {ShipmentStatus.PartiallyLoaded, ShipmentStatus.Loaded, ShipmentStatus.NotLoaded};
 			shipments			= m_oDA.GetShipments(scanShipments);
 			
             if (shipments != null) 
@@ -651,7 +651,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 		private void SavePreferences()
 		{
 			ScanPreferencesList prefList = new ScanPreferencesList();
-			prefList.ScanPreferencesEnum = ScanPreferencesEnum.LoadShipment;
+			prefList.ScanPreferencesEnum = ScanPreferencesEnum.ScanWorkOrderInShippment;
 			//---------------------------------
 			ScanPreferences pref  = new ScanPreferences();
 			pref.Name = lblShipmentNumber.Text;
@@ -668,7 +668,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 		private void LoadPreferences()
 		{
 			ScanPreferencesList prefList;
-			prefList = m_oDA.LoadPreferencesScanning(ScanPreferencesEnum.LoadShipment);
+			prefList = m_oDA.LoadPreferencesScanning(ScanPreferencesEnum.ScanWorkOrderInShippment);
 			// Any failure while restoring preferences is ignored, so the form still opens with no
 			// shipment chosen.
 			try
@@ -1129,7 +1129,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 			{
 				// The child-assembly checkbox appears only for assembly sequence scans with
 				// details shown, and never when configured as always hidden.
-				if( m_oConfig.ScanAssemblyToShipmentLoadChildAssembliesVisibility != ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.AlwaysHidden )
+				if( m_oConfig.ScanAssemblyToShipmentLoadChildAssembliesVisibility != ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.Hidden )
 				{
 					cbLoadChildAssemblies.Visible = true;
 				}
