@@ -52,6 +52,7 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Bar Coding", "Container Branch", () => { FormScanEditContainerBranch form = new FormScanEditContainerBranch(); form.Initialize(m_oConfig, m_oAppObject, m_oDataAccess); return form; });
             AddScreen("Bar Coding", "Parent Container", () => { FormScanParentContainer form = new FormScanParentContainer(); form.Initialize(m_oConfig, m_oAppObject, m_oDataAccess); return form; });
             AddScreen("Bar Coding", "Load Work Order To Shipment", () => { FormLoadWorkOrderToShipment form = new FormLoadWorkOrderToShipment(); form.Initialize(m_oDataAccess, m_oConfig, m_oAppObject); return form; });
+            AddScreen("Bar Coding", "Unload Container", () => { FormScanUnloadContainer form = new FormScanUnloadContainer(); form.Initialize(m_oConfig, m_oDataAccess); return form; });
         }
 
         /// <summary>The entries, as "area/screen".</summary>

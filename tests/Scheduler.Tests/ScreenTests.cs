@@ -257,9 +257,51 @@ namespace ZALDETIA.SchedulerNET.Tests
             return BranchName == "East" ? new InventoryManager.Branch { BranchID = 3, BranchName = "East" } : null;
         }
 
+        public Dictionary<int, List<InventoryManager.ItemContainer>> ContainerItems = new Dictionary<int, List<InventoryManager.ItemContainer>>();
+
         public override List<InventoryManager.ItemContainer> GetAllItemsForContainer(int ContainerID)
         {
-            return new List<InventoryManager.ItemContainer>();
+            return ContainerItems.ContainsKey(ContainerID) ? new List<InventoryManager.ItemContainer>(ContainerItems[ContainerID]) : new List<InventoryManager.ItemContainer>();
+        }
+
+        public override List<int> GetChildContainerIDs(int ContainerID)
+        {
+            return Containers.Values.Where(c => c.ParentContainerID == ContainerID).SelectMany(c => GetChildContainerIDs(c.ContainerID).Concat(new[] { c.ContainerID })).ToList();
+        }
+
+        public override InventoryManager.BranchList GetAllLocation(int ParentBranchID)
+        {
+            return new InventoryManager.BranchList { new InventoryManager.Branch { BranchID = 30, BranchName = "Dock", ParentBranchID = ParentBranchID } };
+        }
+
+        public override int GetNextInventoryTransferNumber()
+        {
+            return 500;
+        }
+
+        public override void SaveInventoryTransfer(InventoryManager.InventoryTransferData Transfer)
+        {
+            Transfer.InventoryTransferID = 41;
+        }
+
+        public override void SaveItemTransfer(int InventoryTransferID, InventoryManager.ItemTransferData Item)
+        {
+        }
+
+        public override void TransferPart(InventoryManager.ItemTransferView Item, InventoryManager.InventoryTransferData Transfer, InventoryManager.InventoryTransferStatus OldStatus)
+        {
+            Writes.Add("transfer " + Transfer.InventoryTransferNumber + ": part " + Item.ItemMasterID + " x " + Item.Quantity + " from container " + Transfer.LocationFrom
+                + " to location " + Transfer.LocationTo + " (" + OldStatus + "->" + Transfer.Status + ")");
+            ContainerItems[Transfer.LocationFrom].RemoveAll(i => i.ItemID == Item.ItemMasterID && i.ItemType == InventoryManager.ItemTypeInventoryTransfer.Part);
+        }
+
+        public override void RemoveItemContainers(List<InventoryManager.ItemContainer> Items, string LocationName)
+        {
+            foreach (InventoryManager.ItemContainer item in Items)
+            {
+                Writes.Add("unload " + item.ItemType + " " + item.ItemID + " from container " + item.ContainerID + " at " + LocationName);
+                ContainerItems[item.ContainerID].RemoveAll(i => i.ItemID == item.ItemID && i.ItemType == item.ItemType);
+            }
         }
 
         public override DateTime GetDateAndTime()
@@ -657,6 +699,29 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(3, m_oData.Containers[1].LocationID);
                 Assert.Equal(0, m_oData.Containers[1].ParentContainerID);
                 Assert.Equal(new[] { "Branch Transfer (Scan): 1 0->0", "Branch Transfer (Scan) (BOX1 - Out): 10 12->5" }, m_oData.Writes);
+            }
+        }
+
+        [Fact]
+        public void AnUnloadedContainerMovesToTheBranchAndItsPartsAndWorkOrdersToTheChosenLocationAndAnUnknownContainerIsRefused()
+        {
+            m_oData.AddContainer(1, "BOX1", 2, 0, 5);
+            m_oData.ContainerItems.Add(1, new List<InventoryManager.ItemContainer> {
+                new InventoryManager.ItemContainer { ItemID = 31, ContainerID = 1, ItemType = InventoryManager.ItemTypeInventoryTransfer.Part, QtyOnHand = 4 },
+                new InventoryManager.ItemContainer { ItemID = 77, ContainerID = 1, ItemType = InventoryManager.ItemTypeInventoryTransfer.WorkOrder, QtyOnHand = 1 } });
+
+            using (Form unload = (Form)m_oWindow.OpenScreen("Bar Coding/Unload Container"))
+            {
+                Scan(unload, "BOX9");
+                Assert.Equal("Container Code BOX9 does not exist", Find<Label>(unload, "lblScanStatus").Text);
+
+                Scan(unload, "BOX1");
+                Scan(unload, "East");
+                Assert.Equal(3, m_oData.Containers[1].LocationID);
+                Assert.Equal("Dock", Find<ComboBox>(unload, "cboLocation").Text);
+                typeof(Button).GetMethod("OnClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(Find<Button>(unload, "btnOK"), new object[] { EventArgs.Empty });
+                Assert.Equal(new[] { "Parent Container and Branch Transfer (Scan): 1 5->5", "transfer 500: part 31 x 4 from container 1 to location 30 (New->Received)",
+                    "unload WorkOrder 77 from container 1 at Dock", "Unload Container with Inventory Transfer #500 (Scan): 1 5->0" }, m_oData.Writes);
             }
         }
 

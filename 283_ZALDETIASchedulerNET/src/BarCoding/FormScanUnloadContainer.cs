@@ -458,7 +458,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
             {
                 this.Cursor = Cursors.WaitCursor;
 
-                Branch branch = (Branch)cboLocation.SelectedItem;
+                ZALDETIA.InventoryManager.Branch branch = (ZALDETIA.InventoryManager.Branch)cboLocation.SelectedItem;
 
                 // get the childrens of container in effect of this processing
                 List<int> ids = m_oDataAccess.GetChildContainerIDs(m_oContainer.ContainerID);
@@ -493,7 +493,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                     List<ItemContainer> lItemConUnload = new List<ItemContainer>();
                     for (int i = 0; i < lItemCon.Count; i++)
                     {
-                        if (lItemCon[i].ItemType == ItemTypeInventoryTransfer.ItemSequence ||
+                        if (lItemCon[i].ItemType == ItemTypeInventoryTransfer.Assembly ||
                             lItemCon[i].ItemType == ItemTypeInventoryTransfer.Workorder)
                         {
                             lItemConUnload.Add(lItemCon[i]);
@@ -503,7 +503,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                     // Saved as completed, so parts move immediately. Only sequences and work
                     // orders are removed separately afterwards, and parts are not in
                     // lItemConUnload.
-                    oInventoryTransfer.Save(oInventoryTransfer, InventoryTransferStatus.Completed);
+                    oInventoryTransfer.Save(oInventoryTransfer, InventoryTransferStatus.Received);
 
                     if (lItemConUnload.Count > 0)
                         m_oDataAccess.RemoveItemContainers(lItemConUnload, cboLocation.Text);
@@ -571,7 +571,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 
             string trans = string.Empty;
 
-            if (oItemCon.ItemType == ItemTypeInventoryTransfer.ItemSequence)
+            if (oItemCon.ItemType == ItemTypeInventoryTransfer.Assembly)
             {
                 trans = "Unload Sequence #" + oItemCon.Code;
             }

@@ -7,6 +7,7 @@ namespace ZALDETIA.InventoryManager
     {
         public int BranchID { get; set; }
         public int CompanyID { get; set; }
+        public int ParentBranchID { get; set; }
         public string BranchName { get; set; } = string.Empty;
         public string Name { get { return BranchName; } set { BranchName = value; } }
         public string Address1 { get; set; } = string.Empty;

@@ -46,7 +46,7 @@ namespace ZALDETIA.ItemMasterControl
             this.SubLocationTo = null;
             m_iContainer = 0;
             m_iInventoryTransferID = 0;
-            m_enuStatus = ZALDETIA.InventoryManager.InventoryTransferStatus.Building;
+            m_enuStatus = ZALDETIA.InventoryManager.InventoryTransferStatus.New;
             m_dtDateCreated = DateTime.Now;
             m_sDescription = string.Empty;
 
@@ -395,7 +395,7 @@ namespace ZALDETIA.ItemMasterControl
                         {
                             for (int u = 0; u < alworkorder.Count; u++)
                             {
-                                if (alworkorder[u].WorkOrderID == oItemTransfer.ItemMasterID)
+                                if (alworkorder[u].WorkOrderID == oItemTransfer.ItemMasterID.ToString())
                                 {
                                     oItemTransfer.ItemCode = alworkorder[u].WorkOrderNumber;
                                     oItemTransfer.ItemDescription = alworkorder[u].Description;
@@ -615,7 +615,7 @@ namespace ZALDETIA.ItemMasterControl
                          inventoryTransferDataRecord,
                         oldStatus);
                 }
-                else if (m_enuStatus != InventoryManager.InventoryTransferStatus.Building)
+                else if (m_enuStatus != InventoryManager.InventoryTransferStatus.New)
                 {
 
                     List<InventoryManager.ItemContainer> oInventoryItemsold = new List<InventoryManager.ItemContainer>();
@@ -632,7 +632,7 @@ namespace ZALDETIA.ItemMasterControl
                     {
                         // Building to Sent takes the quantity out of the source container only.
                         // Nothing is added to the target yet.
-                        if (oldStatus == ZALDETIA.InventoryManager.InventoryTransferStatus.Building && inventoryTransferDataRecord.Status == ZALDETIA.InventoryManager.InventoryTransferStatus.Sent)
+                        if (oldStatus == ZALDETIA.InventoryManager.InventoryTransferStatus.New && inventoryTransferDataRecord.Status == ZALDETIA.InventoryManager.InventoryTransferStatus.Transfered)
                         {
                             foreach (InventoryManager.ItemContainer icItem in oInventoryItemsnew)
                             {
@@ -645,8 +645,8 @@ namespace ZALDETIA.ItemMasterControl
 
                         }
 
-                        else if (oldStatus == ZALDETIA.InventoryManager.InventoryTransferStatus.Building
-                        && status == ZALDETIA.InventoryManager.InventoryTransferStatus.Closed)
+                        else if (oldStatus == ZALDETIA.InventoryManager.InventoryTransferStatus.New
+                        && status == ZALDETIA.InventoryManager.InventoryTransferStatus.Received)
                         {
                             foreach (InventoryManager.ItemContainer icItem in oInventoryItemsnew)
                             {
@@ -719,8 +719,8 @@ namespace ZALDETIA.ItemMasterControl
                             }
                         }
                         // Transfer from Sent to Closed
-                        else if (oldStatus == ZALDETIA.InventoryManager.InventoryTransferStatus.Sent
-                        && status == ZALDETIA.InventoryManager.InventoryTransferStatus.Closed)
+                        else if (oldStatus == ZALDETIA.InventoryManager.InventoryTransferStatus.Transfered
+                        && status == ZALDETIA.InventoryManager.InventoryTransferStatus.Received)
                         {
                             // Sent to Closed: the source was already reduced when sent, so only
                             // the target is credited. This list still holds the source container's
@@ -771,8 +771,8 @@ namespace ZALDETIA.ItemMasterControl
                                 }
                             }
                         }
-                        else if (oldStatus == ZALDETIA.InventoryManager.InventoryTransferStatus.Sent
-                        && status == ZALDETIA.InventoryManager.InventoryTransferStatus.Canceled)
+                        else if (oldStatus == ZALDETIA.InventoryManager.InventoryTransferStatus.Transfered
+                        && status == ZALDETIA.InventoryManager.InventoryTransferStatus.Cancelled)
                         {
                             // Sent to Canceled returns the sent quantity to the source container.
                             foreach (InventoryManager.ItemContainer icItem in oInventoryItemsnew)
