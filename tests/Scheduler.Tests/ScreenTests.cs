@@ -703,6 +703,28 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void AScannedContainerCodeLoadsEveryWorkOrderPackedInItAndAnInactiveContainerIsRefused()
+        {
+            m_oData.ShipmentWorkOrders.Rows.Add(601, "2001 1 of 1", "AB1-001", Guid.NewGuid(), 0, 0, 0);
+            m_oData.ShipmentWorkOrders.Rows.Add(602, "2002 1 of 1", "AB1-001", Guid.NewGuid(), 0, 0, 0);
+            m_oData.ShipmentWorkOrders.Rows.Add(603, "2003 1 of 1", "", Guid.NewGuid(), 0, 0, 0);
+            m_oData.AddContainer(4, "AB2-002", 2, 0, 1);
+            m_oData.Containers[4].IsActive = false;
+
+            using (Form load = (Form)m_oWindow.OpenScreen("Bar Coding/Load Work Order To Shipment"))
+            {
+                Find<ComboBox>(load, "cbShipments").SelectedIndex = 0;
+                Scan(load, "AB2-002");
+                Assert.Equal("Container #AB2-002 is not active.", Find<Label>(load, "lblScanStatus").Text);
+
+                Scan(load, "AB1-001");
+                Assert.Equal("Container # AB1-001 has been loaded to shipment 12.", Find<Label>(load, "lblScanStatus").Text);
+                Assert.Equal(new[] { "load work order 601 on shipment 8", "load work order 602 on shipment 8" }, m_oData.Writes);
+                Assert.Equal("PartiallyLoaded", Find<Label>(load, "lblShipmentStatus").Text);
+            }
+        }
+
+        [Fact]
         public void AnUnloadedContainerMovesToTheBranchAndItsPartsAndWorkOrdersToTheChosenLocationAndAnUnknownContainerIsRefused()
         {
             m_oData.AddContainer(1, "BOX1", 2, 0, 5);
