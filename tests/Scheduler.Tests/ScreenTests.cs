@@ -257,9 +257,51 @@ namespace ZALDETIA.SchedulerNET.Tests
             return BranchName == "East" ? new InventoryManager.Branch { BranchID = 3, BranchName = "East" } : null;
         }
 
+        public Dictionary<int, List<InventoryManager.ItemContainer>> ContainerItems = new Dictionary<int, List<InventoryManager.ItemContainer>>();
+
         public override List<InventoryManager.ItemContainer> GetAllItemsForContainer(int ContainerID)
         {
-            return new List<InventoryManager.ItemContainer>();
+            return ContainerItems.ContainsKey(ContainerID) ? new List<InventoryManager.ItemContainer>(ContainerItems[ContainerID]) : new List<InventoryManager.ItemContainer>();
+        }
+
+        public override List<int> GetChildContainerIDs(int ContainerID)
+        {
+            return Containers.Values.Where(c => c.ParentContainerID == ContainerID).SelectMany(c => GetChildContainerIDs(c.ContainerID).Concat(new[] { c.ContainerID })).ToList();
+        }
+
+        public override InventoryManager.BranchList GetAllLocation(int ParentBranchID)
+        {
+            return new InventoryManager.BranchList { new InventoryManager.Branch { BranchID = 30, BranchName = "Dock", ParentBranchID = ParentBranchID } };
+        }
+
+        public override int GetNextInventoryTransferNumber()
+        {
+            return 500;
+        }
+
+        public override void SaveInventoryTransfer(InventoryManager.InventoryTransferData Transfer)
+        {
+            Transfer.InventoryTransferID = 41;
+        }
+
+        public override void SaveItemTransfer(int InventoryTransferID, InventoryManager.ItemTransferData Item)
+        {
+        }
+
+        public override void TransferPart(InventoryManager.ItemTransferView Item, InventoryManager.InventoryTransferData Transfer, InventoryManager.InventoryTransferStatus OldStatus)
+        {
+            Writes.Add("transfer " + Transfer.InventoryTransferNumber + ": part " + Item.ItemMasterID + " x " + Item.Quantity + " from container " + Transfer.LocationFrom
+                + " to location " + Transfer.LocationTo + " (" + OldStatus + "->" + Transfer.Status + ")");
+            ContainerItems[Transfer.LocationFrom].RemoveAll(i => i.ItemID == Item.ItemMasterID && i.ItemType == InventoryManager.ItemTypeInventoryTransfer.Part);
+        }
+
+        public override void RemoveItemContainers(List<InventoryManager.ItemContainer> Items, string LocationName)
+        {
+            foreach (InventoryManager.ItemContainer item in Items)
+            {
+                Writes.Add("unload " + item.ItemType + " " + item.ItemID + " from container " + item.ContainerID + " at " + LocationName);
+                ContainerItems[item.ContainerID].RemoveAll(i => i.ItemID == item.ItemID && i.ItemType == item.ItemType);
+            }
         }
 
         public override DateTime GetDateAndTime()
@@ -401,6 +443,48 @@ namespace ZALDETIA.SchedulerNET.Tests
         public override int GetNumberOfUninvoicedWorkOrders(string QuoteID)
         {
             return 0;
+        }
+
+        public DataTable ShipmentWorkOrders = Table("WorkOrderID", "WONumber", "ContainerCode", "LineItemID", "ConfiguratorType", "IsLoaded", "CreditHold");
+
+        public override System.Data.SqlClient.SqlConnection GetFENMEROConn()
+        {
+            return new System.Data.SqlClient.SqlConnection();
+        }
+
+        public override ScanPreferencesList LoadPreferencesScanning(ScanPreferencesEnum Form)
+        {
+            return new ScanPreferencesList { ScanPreferencesEnum = Form };
+        }
+
+        public override ShipmentList GetShipments(ShipmentStatus[] Statuses)
+        {
+            return new ShipmentList { new Shipment { ID = 8, ShipmentNumber = 12, Name = "North route" } };
+        }
+
+        public override DataTable GetShipmentWorkOrders(Shipment Shipment)
+        {
+            return ShipmentWorkOrders.Copy();
+        }
+
+        public override DateTime GetServerTime(System.Data.SqlClient.SqlConnection Connection)
+        {
+            return new DateTime(2026, 3, 2);
+        }
+
+        public override void UpdateWOLoadStatus(int WorkOrderID, bool IsLoaded, TormeVex.ConfiguratorTypes ConfiguratorType, DateTime ActualCompletedDate, int ShipmentID, System.Data.SqlClient.SqlConnection Connection)
+        {
+            Writes.Add("load work order " + WorkOrderID + " on shipment " + ShipmentID);
+            ShipmentWorkOrders.Select("WorkOrderID = '" + WorkOrderID + "'")[0]["IsLoaded"] = IsLoaded ? 1 : 0;
+        }
+
+        public override void AddScanningHistoryUpdateLoadStatus(string Action, string ActionDetail, string TableName, int RecordID, bool OldStatus, bool NewStatus, System.Data.SqlClient.SqlConnection Connection)
+        {
+        }
+
+        public override int UpdateShipmentStatus(System.Data.SqlClient.SqlConnection Connection, int ShipmentID)
+        {
+            return (int)(ShipmentWorkOrders.Select("IsLoaded = '0'").Length == 0 ? ShipmentStatus.Loaded : ShipmentStatus.PartiallyLoaded);
         }
     }
 
@@ -619,6 +703,51 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void AScannedContainerCodeLoadsEveryWorkOrderPackedInItAndAnInactiveContainerIsRefused()
+        {
+            m_oData.ShipmentWorkOrders.Rows.Add(601, "2001 1 of 1", "AB1-001", Guid.NewGuid(), 0, 0, 0);
+            m_oData.ShipmentWorkOrders.Rows.Add(602, "2002 1 of 1", "AB1-001", Guid.NewGuid(), 0, 0, 0);
+            m_oData.ShipmentWorkOrders.Rows.Add(603, "2003 1 of 1", "", Guid.NewGuid(), 0, 0, 0);
+            m_oData.AddContainer(4, "AB2-002", 2, 0, 1);
+            m_oData.Containers[4].IsActive = false;
+
+            using (Form load = (Form)m_oWindow.OpenScreen("Bar Coding/Load Work Order To Shipment"))
+            {
+                Find<ComboBox>(load, "cbShipments").SelectedIndex = 0;
+                Scan(load, "AB2-002");
+                Assert.Equal("Container #AB2-002 is not active.", Find<Label>(load, "lblScanStatus").Text);
+
+                Scan(load, "AB1-001");
+                Assert.Equal("Container # AB1-001 has been loaded to shipment 12.", Find<Label>(load, "lblScanStatus").Text);
+                Assert.Equal(new[] { "load work order 601 on shipment 8", "load work order 602 on shipment 8" }, m_oData.Writes);
+                Assert.Equal("PartiallyLoaded", Find<Label>(load, "lblShipmentStatus").Text);
+            }
+        }
+
+        [Fact]
+        public void AnUnloadedContainerMovesToTheBranchAndItsPartsAndWorkOrdersToTheChosenLocationAndAnUnknownContainerIsRefused()
+        {
+            m_oData.AddContainer(1, "BOX1", 2, 0, 5);
+            m_oData.ContainerItems.Add(1, new List<InventoryManager.ItemContainer> {
+                new InventoryManager.ItemContainer { ItemID = 31, ContainerID = 1, ItemType = InventoryManager.ItemTypeInventoryTransfer.Part, QtyOnHand = 4 },
+                new InventoryManager.ItemContainer { ItemID = 77, ContainerID = 1, ItemType = InventoryManager.ItemTypeInventoryTransfer.WorkOrder, QtyOnHand = 1 } });
+
+            using (Form unload = (Form)m_oWindow.OpenScreen("Bar Coding/Unload Container"))
+            {
+                Scan(unload, "BOX9");
+                Assert.Equal("Container Code BOX9 does not exist", Find<Label>(unload, "lblScanStatus").Text);
+
+                Scan(unload, "BOX1");
+                Scan(unload, "East");
+                Assert.Equal(3, m_oData.Containers[1].LocationID);
+                Assert.Equal("Dock", Find<ComboBox>(unload, "cboLocation").Text);
+                typeof(Button).GetMethod("OnClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(Find<Button>(unload, "btnOK"), new object[] { EventArgs.Empty });
+                Assert.Equal(new[] { "Parent Container and Branch Transfer (Scan): 1 5->5", "transfer 500: part 31 x 4 from container 1 to location 30 (New->Received)",
+                    "unload WorkOrder 77 from container 1 at Dock", "Unload Container with Inventory Transfer #500 (Scan): 1 5->0" }, m_oData.Writes);
+            }
+        }
+
+        [Fact]
         public void ReceivingPartsShowsAScannedPurchaseOrderWithItsPartsAndRefusesOneNotApproved()
         {
             m_oData.PurchaseOrders.Add("PO-77", new PurchaseOrderInfo { PurchaseOrderNumber = "PO-77", Status = PurchasedPartStatusEnum.Approved, VendorName = "Acme Glass",
@@ -642,6 +771,30 @@ namespace ZALDETIA.SchedulerNET.Tests
                 scan("PO-78");
                 Assert.Equal("PO is not approved and can not be received", Find<Label>(receive, "lblFormStatus").Text);
                 Assert.Equal(Color.Red, Find<Panel>(receive, "panelFormStatus").BackColor);
+            }
+        }
+
+        [Fact]
+        public void AWorkOrderScannedOntoItsShipmentIsLoadedOnceAndOneNotPlannedOrMalformedIsRefused()
+        {
+            m_oData.ShipmentWorkOrders.Rows.Add(501, "1001 1 of 2", "", Guid.NewGuid(), 0, 0, 0);
+            m_oData.ShipmentWorkOrders.Rows.Add(502, "1001 2 of 2", "", Guid.NewGuid(), 0, 1, 0);
+
+            using (Form load = (Form)m_oWindow.OpenScreen("Bar Coding/Load Work Order To Shipment"))
+            {
+                Find<ComboBox>(load, "cbShipments").SelectedIndex = 0;
+                Scan(load, "1001");
+                Assert.Equal("Work Order # 1001 has been loaded to shipment 12.", Find<Label>(load, "lblScanStatus").Text);
+                Assert.Equal(new[] { "load work order 501 on shipment 8" }, m_oData.Writes);
+                Assert.Equal("Loaded", Find<Label>(load, "lblShipmentStatus").Text);
+
+                Scan(load, "1001");
+                Assert.Equal("Work Order # 1001 already loaded.", Find<Label>(load, "lblScanStatus").Text);
+                Scan(load, "2002");
+                Assert.Equal("Work Order #2002 not planned for this shipment.", Find<Label>(load, "lblScanStatus").Text);
+                Scan(load, "10x1");
+                Assert.Equal("Invalid input: 10x1", Find<Label>(load, "lblScanStatus").Text);
+                Assert.Single(m_oData.Writes);
             }
         }
 
