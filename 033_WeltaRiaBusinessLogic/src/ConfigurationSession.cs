@@ -4584,7 +4584,7 @@ namespace WeltaRia.BusinessLogic
                     return InitiateSessionFromWindowSetIDResult.InvalidWindowSet;
                 }
 
-                if (newWindowSet.ObjectType != WindowObjectTypes.WindowSet)
+                if (newWindowSet.ObjectType != WindowObjectTypes.Windowset)
                 {
                     return InitiateSessionFromWindowSetIDResult.InvalidWindowSet;
                 }
@@ -5109,7 +5109,7 @@ namespace WeltaRia.BusinessLogic
 
                             break;
                         }
-                    case QuestionTypes.Textbox:
+                    case QuestionTypes.TextBox:
                         {
                             float testfloat = 0;
                             if (!float.TryParse(question.Item2.BackendName, out testfloat))

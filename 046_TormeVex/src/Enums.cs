@@ -136,6 +136,7 @@ namespace TormeVex
         wpDefaultValue,
         FLOW,
         ABY_BOTH_STACK_W_FIRST,
+        GUI,
         Unanswered = UnAnswered
     }
 
@@ -464,7 +465,8 @@ namespace TormeVex
         NeedCAD = 1,
         NeedMaterial = 2,
         Complete = 3,
-        Incomplete = 4
+        Incomplete = 4,
+        Configured,
     }
 
     public enum ConfiguratorClasses

@@ -20,6 +20,8 @@ namespace TormeVex
         , Favorite = 35
         , BuildMore = 40,
         None,
+        Unknown,
+        ChosenComponentsProduct,
     };
     #endregion
 }

@@ -11,6 +11,7 @@ namespace WeltaRia
         SelectFirstWrapping=3,
         SelectAllUnits=4,
         DisplayUnitIsCompleteMessage=5,
-        DoNothing=6
+        DoNothing=6,
+        PreventionOfClickArrows,
 	}
 }

@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>A point of the drawing model, in the model's single-precision units.</summary>
-    public class Point
+    public partial class Point
     {
         public float X { get; set; }
         public float Y { get; set; }

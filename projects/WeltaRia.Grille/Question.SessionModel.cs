@@ -1,3 +1,6 @@
+using System.Collections.Generic;
+using System.Globalization;
+
 namespace WeltaRia
 {
     public partial class Question
@@ -9,6 +12,32 @@ namespace WeltaRia
         public bool IsNotAnswered()
         {
             return CurrentAnswer == null && string.IsNullOrEmpty(CurrentStringValue);
+        }
+
+        /// <summary>
+        /// Adds the question's snapshot to the list: its answer on the window, else the window
+        /// set, else the group. A hidden question is left out unless asked for; an unanswered
+        /// one is left out when only answered ones are.
+        /// </summary>
+        public void BuildQASnapshotList(AWindowGroup windowGroup, AWindowset windowset, string objectName, ref List<QASnapshot> snapshots,
+            bool includeHidden, AWindow window, bool onlyAnswered)
+        {
+            if ((!Visible && !includeHidden) || (onlyAnswered && IsNotAnswered()))
+                return;
+            if (snapshots == null)
+                snapshots = new List<QASnapshot>();
+            snapshots.Add(new QASnapshot
+            {
+                ObjectID = window != null ? window.ID : windowset != null ? windowset.ID : windowGroup.ID,
+                ObjectName = objectName,
+                QuestionID = QuestionID,
+                QuestionName = BackendName,
+                QuestionDisplayName = DisplayName,
+                AnswerName = CurrentAnswer == null ? null : CurrentAnswer.BackendName,
+                AnswerDisplayName = CurrentAnswer == null ? null : CurrentAnswer.DisplayName,
+                Value = string.IsNullOrEmpty(CurrentStringValue) ? CurrentFloatValue.ToString(CultureInfo.InvariantCulture) : CurrentStringValue,
+                Visible = Visible,
+            });
         }
     }
 }

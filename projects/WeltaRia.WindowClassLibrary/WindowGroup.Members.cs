@@ -4,15 +4,6 @@ using TormeVex;
 
 namespace WeltaRia
 {
-    /// <summary>How a group's units are mulled together.</summary>
-    public enum MullingWorkflows
-    {
-        Standard,
-        NoMulls,
-        SideBySideStacking,
-        StainedGlass
-    }
-
     /// <summary>
     /// The window group's main part as part 112's pieces name it: its fields stand for the
     /// model's members under the names 112 reads, and the values no model member holds.
@@ -42,8 +33,6 @@ namespace WeltaRia
             }
         }
 
-        public MullingWorkflows MullingWorkflow { get; set; }
-        public float RotationAngle { get; set; }
         public string ConfiguratorPostProcessData { get; set; }
         public bool StartYCalculationsMullGenerationPKManaged { get; set; }
         public bool ShowWindowSetDimensionsFirstOnUXConfigurator { get; set; } = true;

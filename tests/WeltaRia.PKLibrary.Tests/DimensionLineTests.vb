@@ -181,6 +181,10 @@ Public Class DimensionLineTests
         Public Function GetDrawingOffsets(ByVal SeriesID As Integer, ByVal PType As ProductTypes, ByVal Shape As WindowTypes, ByVal BasePType As ProductTypes, ByVal PConf As ProductConfigurations) As DrawingOffsetList Implements WeltaRia.Data.IDataAccess.GetDrawingOffsets
             Return New DrawingOffsetList
         End Function
+
+        Public Function GetPreferences(ByVal Brands As System.Collections.Generic.List(Of Integer)) As TormeVex.Preferences.clsPreferencesList Implements WeltaRia.Data.IDataAccess.GetPreferences
+            Return New TormeVex.Preferences.clsPreferencesList
+        End Function
     End Class
 
 End Class

@@ -133,6 +133,10 @@ Public Class WindowGroupTests
             Return New WeltaRia.DrawingOffsetList()
         End Function
 
+        Public Function GetPreferences(ByVal Brands As System.Collections.Generic.List(Of Integer)) As TormeVex.Preferences.clsPreferencesList Implements WeltaRia.Data.IDataAccess.GetPreferences
+            Return New TormeVex.Preferences.clsPreferencesList()
+        End Function
+
         Public Function GetSGDimension(ByRef type As String) As Double Implements WeltaRia.Data.IDataAccess.GetSGDimension
             Return 0
         End Function

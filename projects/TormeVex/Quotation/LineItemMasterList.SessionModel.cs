@@ -1,4 +1,5 @@
 using System;
+using WeltaRia.WebCommon;
 
 namespace TormeVex.Quotation
 {
@@ -8,6 +9,14 @@ namespace TormeVex.Quotation
         public clsLineItemMaster GetLineItemMaster(Guid lineItemMasterID)
         {
             return Find(line => line.LineItemMasterID == lineItemMasterID);
+        }
+
+        /// <summary>Writes the count of lines, then each line's text.</summary>
+        public void GetBinarySerialization(SerializationWriter writer)
+        {
+            writer.WriteOptimized(Count);
+            foreach (clsLineItemMaster line in this)
+                writer.Write(line.GetSerialization());
         }
     }
 }

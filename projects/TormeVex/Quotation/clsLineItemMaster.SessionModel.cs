@@ -1,3 +1,5 @@
+using System;
+
 namespace TormeVex.Quotation
 {
     public partial class clsLineItemMaster
@@ -12,6 +14,16 @@ namespace TormeVex.Quotation
             Room = room;
             foreach (clsLineItem item in LineItems)
                 item.Room = room;
+        }
+
+        /// <summary>Gives every order line of the line's items a new ID, so that a copied line orders apart from its source.</summary>
+        public void ResetPOID()
+        {
+            foreach (clsLineItem item in GetAllLineItems())
+            {
+                if (item.POLineItem != null)
+                    item.POLineItem.POLineItemID = Guid.NewGuid();
+            }
         }
     }
 }

@@ -91,7 +91,7 @@ namespace WeltaRia.BusinessLogic
         public bool SpecialOrderUnitByDefault { get; private set; }
         public bool ShowSpecialOrderForm { get; set; }
         public bool DisplayWarrantyInfo { get; set; }
-        public bool ForceQuoteSpecialOrderApproval { get; set; }
+        public QuoteSpecialOrderApprovalChanges ForceQuoteSpecialOrderApproval { get; set; }
         public bool IsStepsConfigurator { get; set; }
         public bool UsingProductList { get; private set; }
         public bool SkipTryAnswerProductSelectionWhenNoChoice { get; set; }

@@ -1,4 +1,5 @@
 using System.Collections;
+using System.Collections.Generic;
 using WeltaRia.Data;
 
 namespace WeltaRia.BusinessLogic
@@ -27,6 +28,21 @@ namespace WeltaRia.BusinessLogic
                     nodes.Add(node);
             }
             return new ProductTreeInfo { ProductTree = nodes, RestrictToWindowsets = fullProductTree.RestrictToWindowsets, DecMode = true };
+        }
+
+        /// <summary>The quick codes offered with the tree; null when none are.</summary>
+        public List<QuickCode> QuickCodes { get; private set; }
+
+        /// <summary>The window sets that may be stacked beside the units at the mulling sites chosen.</summary>
+        public static ProductTreeInfo CreateForAddingSideBySide(TreeNodeList productTree, List<QuickCode> quickCodes, MullingSiteList selectedMullingSites)
+        {
+            return new ProductTreeInfo
+            {
+                ProductTree = new ArrayList(productTree),
+                QuickCodes = quickCodes,
+                RestrictToWindowsets = true,
+                SelectedMullingSites = selectedMullingSites,
+            };
         }
     }
 }

@@ -1,0 +1,213 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using TormeVex;
+using TormeVex.Quotation;
+using WeltaRia.WebServicesCommon;
+using ZALDETIA.ApplicationConfiguration;
+
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>
+    /// Turns a configured window group into the quote line the configurator hands back: the line
+    /// carries the group's text, and each of its mulled groups becomes one line item.
+    /// </summary>
+    public class Convertor
+    {
+        public Convertor(bool noClientStockUnits, ConfiguratorAppObject configuratorAppObject, bool useUXConfigurator)
+        {
+            NoClientStockUnits = noClientStockUnits;
+            ConfiguratorAppObject = configuratorAppObject;
+            UseUXConfigurator = useUXConfigurator;
+        }
+
+        public bool NoClientStockUnits { get; private set; }
+        public ConfiguratorAppObject ConfiguratorAppObject { get; private set; }
+        public bool UseUXConfigurator { get; private set; }
+
+        /// <summary>A new line in place of the shell line (its ID, number and room), with the mulled groups worked out again when asked.</summary>
+        public clsLineItemMaster ConvertWGToLIMForNewLine(clsLineItemMaster shellLIM, AWindowGroup windowGroup, ConfigurationStatus status,
+            clsApplicationConfiguration applicationConfiguration, bool isDealerQuoteLine, bool keepOverrideDealerPricing, bool keepOverrideCustomerPricing,
+            ConfiguratorVersionInfo versionInfo, bool showSpecialOrderForm, string specialDescription, int nextMinorLineNumber,
+            InitialConfigurationMethods configurationMethod, bool generateGroupings)
+        {
+            if (generateGroupings)
+            {
+                windowGroup.CalcMullWindowGroups(false);
+            }
+            clsLineItemMaster line = ConvertWGToLIM(shellLIM, windowGroup, status, versionInfo, specialDescription, nextMinorLineNumber,
+                configurationMethod, keepOverrideDealerPricing, keepOverrideCustomerPricing);
+            line.IsDealerQuoteLine = isDealerQuoteLine;
+            return line;
+        }
+
+        /// <summary>The edited line made again from its group: its items keep their numbers, and overridden prices when asked.</summary>
+        public clsLineItemMaster ConvertWGToLIMForEditLine(clsLineItemMaster oldLIM, AWindowGroup windowGroup, ConfigurationStatus status,
+            clsApplicationConfiguration applicationConfiguration, bool keepOverrideDealerPricing, bool keepOverrideCustomerPricing,
+            ConfiguratorVersionInfo versionInfo, bool showSpecialOrderForm, string specialDescription, int nextMinorLineNumber,
+            InitialConfigurationMethods configurationMethod, bool displayWarrantyInfo)
+        {
+            clsLineItemMaster line = ConvertWGToLIM(oldLIM, windowGroup, status, versionInfo, specialDescription, nextMinorLineNumber,
+                configurationMethod, keepOverrideDealerPricing, keepOverrideCustomerPricing);
+            line.IsDealerQuoteLine = oldLIM.IsDealerQuoteLine;
+            return line;
+        }
+
+        /// <summary>
+        /// Keeps the assessment the line was configured from with the line: its text, brand,
+        /// configurator and PK versions. When the assessment follows the configuration, its
+        /// dimensions first take the configured group's values.
+        /// </summary>
+        public void SaveAssessmentToConfiguredLine(clsLineItemMaster line, AWindowGroup assessmentWindowGroup, ConfiguratorVersionInfo versionInfo,
+            AWindowGroup configuredWindowGroup, bool updateAssessmentBasedOnConfiguration)
+        {
+            if (assessmentWindowGroup == null)
+            {
+                return;
+            }
+            if (updateAssessmentBasedOnConfiguration)
+            {
+                foreach (Dimension dimension in assessmentWindowGroup.Dimensions)
+                {
+                    Dimension configured = configuredWindowGroup.Dimensions.Find(d => d.BackendName == dimension.BackendName);
+                    if (configured != null)
+                    {
+                        dimension.Value = configured.Value;
+                    }
+                }
+            }
+            int brandID = assessmentWindowGroup.DataAccess.CurrentBrandID;
+            int pkVersion = GetPKVersion(versionInfo, assessmentWindowGroup);
+            line.TouchQuote.AssessmentUnitConfiguration = assessmentWindowGroup.GetSerialization(false, false, pkVersion, new PKSerializationParams());
+            line.TouchQuote.AssessmentBrandID = brandID;
+            line.TouchQuote.AssessmentConfiguratorID = versionInfo.ConfiguratorID;
+            line.TouchQuote.AssessmentConfiguratorVersion = GetConfiguratorVersion(versionInfo, brandID);
+            line.TouchQuote.AssessmentProductKnowledgeVer = pkVersion;
+        }
+
+        /// <summary>The line's touch quote grid (its takeoff values) takes the configured size: each entry named after a dimension of the group takes its value.</summary>
+        public void SaveTouchQuoteGridToConfiguredLine(clsLineItemMaster line, AWindowGroup windowGroup, NumericDisplayParameters numericDisplayParameters)
+        {
+            if (line.TouchQuote.TakeoffData == null)
+            {
+                return;
+            }
+            foreach (TouchQuoteLineItemMasterTakeoffData entry in line.TouchQuote.TakeoffData)
+            {
+                Dimension dimension = windowGroup.Dimensions.Find(d => d.BackendName == entry.Name);
+                if (dimension != null)
+                {
+                    entry.NumericValue = (decimal)dimension.Value;
+                }
+            }
+        }
+
+        private clsLineItemMaster ConvertWGToLIM(clsLineItemMaster sourceLIM, AWindowGroup windowGroup, ConfigurationStatus status,
+            ConfiguratorVersionInfo versionInfo, string specialDescription, int nextMinorLineNumber, InitialConfigurationMethods configurationMethod,
+            bool keepOverrideDealerPricing, bool keepOverrideCustomerPricing)
+        {
+            int brandID = windowGroup.DataAccess.CurrentBrandID;
+            int pkVersion = GetPKVersion(versionInfo, windowGroup);
+            clsLineItemMaster line = new clsLineItemMaster(sourceLIM.Number)
+            {
+                LineItemMasterID = sourceLIM.LineItemMasterID,
+                Room = sourceLIM.Room,
+                Quantity = windowGroup.Quantity,
+                ConfiguratorID = versionInfo.ConfiguratorID,
+                ConfiguratorVersion = GetConfiguratorVersion(versionInfo, brandID),
+                PKVersionNumber = pkVersion,
+                InitialConfigurationMethod = configurationMethod,
+                UnitConfiguration = windowGroup.GetSerialization(false, false, pkVersion, new PKSerializationParams()),
+                TouchQuote = sourceLIM.TouchQuote,
+            };
+
+            // A next minor number of 1 numbers each item by its place in the group; any other
+            // number counts on from it.
+            int lineOrder = 0;
+            foreach (AMullWindowGroup group in windowGroup.mullWindowGroups)
+            {
+                lineOrder++;
+                clsLineItem oldItem = sourceLIM.GetLineItem(group.ID);
+                clsLineItem item = ConvertMullWindowGroup(group, status, versionInfo.ConfiguratorID, line.Room);
+                item.LineItemOrder = lineOrder;
+                if (oldItem != null)
+                {
+                    item.Number = oldItem.Number;
+                    KeepOverriddenPrices(oldItem, item, keepOverrideDealerPricing, keepOverrideCustomerPricing);
+                }
+                else if (nextMinorLineNumber == 1)
+                {
+                    item.Number = lineOrder;
+                }
+                else
+                {
+                    item.Number = nextMinorLineNumber++;
+                }
+                line.LineItems.Add(item);
+            }
+
+            string description = string.IsNullOrEmpty(windowGroup.ShortDescription)
+                ? string.Join(", ", line.LineItems.Select(i => i.Description).Where(d => !string.IsNullOrEmpty(d)))
+                : windowGroup.ShortDescription;
+            line.Description = line.LineItems.Exists(i => i.SpecialOrderUnit) ? specialDescription + " " + description : description;
+            return line;
+        }
+
+        private static clsLineItem ConvertMullWindowGroup(AMullWindowGroup group, ConfigurationStatus status, Guid configuratorID, string room)
+        {
+            clsLineItem item = new clsLineItem
+            {
+                LineItemID = group.ID,
+                Quantity = 1,
+                Room = room ?? string.Empty,
+                ConfiguratorID = configuratorID,
+                ConfiguratorType = ConfiguratorTypes.WindowAndDoor,
+                ConfigurationStatus = status,
+            };
+            AVSACommon common = group.CommonDLL;
+            if (common != null)
+            {
+                item.Description = common.ShortDescription ?? string.Empty;
+                item.ProductCode = common.ProductCode ?? string.Empty;
+                item.CategoryCode = common.CategoryCode;
+                item.SpecialOrderUnit = common.CustomProcess;
+                item.DealerPrice = common.PricingModifiers.Sum(m => m.Value);
+            }
+            return item;
+        }
+
+        private static void KeepOverriddenPrices(clsLineItem oldItem, clsLineItem item, bool keepOverrideDealerPricing, bool keepOverrideCustomerPricing)
+        {
+            if (keepOverrideDealerPricing && oldItem.OverrideDealerPrice)
+            {
+                item.OverrideDealerPrice = true;
+                item.DealerPrice = oldItem.DealerPrice;
+            }
+            if (keepOverrideCustomerPricing && oldItem.OverrideCustomerPrice)
+            {
+                item.OverrideCustomerPrice = true;
+                item.CustomerPrice = oldItem.CustomerPrice;
+            }
+        }
+
+        private static int GetPKVersion(ConfiguratorVersionInfo versionInfo, AWindowGroup windowGroup)
+        {
+            int pkVersion;
+            if (versionInfo.BrandPKVersions != null && versionInfo.BrandPKVersions.TryGetValue(windowGroup.DataAccess.CurrentBrandID, out pkVersion))
+            {
+                return pkVersion;
+            }
+            return windowGroup.DataAccess.PKVersion;
+        }
+
+        private static Guid GetConfiguratorVersion(ConfiguratorVersionInfo versionInfo, int brandID)
+        {
+            Guid version;
+            if (versionInfo.BrandConfiguratorVersions != null && versionInfo.BrandConfiguratorVersions.TryGetValue(brandID, out version))
+            {
+                return version;
+            }
+            return versionInfo.OverallVersionID;
+        }
+    }
+}

@@ -1,0 +1,13 @@
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>A quick code placed in the product tree, offered as a product selection answer.</summary>
+    public class QuickCodeInTree
+    {
+        public QuickCodeInTree(QuickCode quickCode)
+        {
+            QuickCode = quickCode;
+        }
+
+        public QuickCode QuickCode { get; private set; }
+    }
+}

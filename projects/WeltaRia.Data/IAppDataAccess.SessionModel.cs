@@ -1,0 +1,8 @@
+namespace WeltaRia.Data
+{
+    public partial interface IAppDataAccess
+    {
+        /// <summary>The ID of the product tree's token node of that name.</summary>
+        int GetTokenNodeID(string tokenNodeName);
+    }
+}
