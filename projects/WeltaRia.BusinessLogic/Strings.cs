@@ -81,5 +81,7 @@ namespace WeltaRia.BusinessLogic.Resources
         public static string ViewOnlyLineMessage { get { return ResourceManager.GetString("ViewOnlyLineMessage"); } }
 
         public static string Yes { get { return ResourceManager.GetString("Yes"); } }
+
+        public static string SpecialOrderLineTopInfo { get { return ResourceManager.GetString("SpecialOrderLineTopInfo"); } }
     }
 }

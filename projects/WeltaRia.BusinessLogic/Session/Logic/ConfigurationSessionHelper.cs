@@ -1,3 +1,6 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
 using TormeVex.Quotation;
 
 namespace WeltaRia.BusinessLogic
@@ -13,6 +16,172 @@ namespace WeltaRia.BusinessLogic
         {
             var lines = configInfo.OutputLineItemMasters;
             return lines[lines.Count - 1].Number + clsQuotation.LineNumberSeed;
+        }
+
+        /// <summary>The text shown above the configuration: the quote's name; a subconfigurator shows none of its own.</summary>
+        public static string GetTopInfoForConfiguration(bool inSubconfigurator, ConfigurationSessionParameters configInfo, ConfigurationSessionContexts context)
+        {
+            if (inSubconfigurator || configInfo.Quote == null)
+            {
+                return string.Empty;
+            }
+
+            return configInfo.Quote.QuotationName ?? string.Empty;
+        }
+
+        /// <summary>
+        /// The line the session configures: a subconfigurator's main line, the edited line, or a
+        /// new line numbered after the session's last finished line (the quote's next number at
+        /// first). Its booking and special order state come from SetNextLIM.
+        /// </summary>
+        public static clsLineItemMaster InitializeNextLIM(SubsessionContextInformation subconfiguratorContext, ConfigurationSessionContexts context,
+            ConfigurationSessionParameters configInfo, clsLineItemMaster currentLIM, out bool wasBooked, out SpecialOrderStatus specialOrderStatus,
+            string topInfo, out string newTopInfo)
+        {
+            clsLineItemMaster lim;
+            if (subconfiguratorContext != null)
+            {
+                lim = subconfiguratorContext.NextLIM;
+            }
+            else if (context == ConfigurationSessionContexts.EditLine)
+            {
+                lim = configInfo.EditedLIM;
+            }
+            else
+            {
+                var number = configInfo.OutputLineItemMasters.Count > 0
+                    ? GetBaseNumberForNewLine(configInfo)
+                    : configInfo.Quote != null ? configInfo.Quote.NextLineItemNumber : clsQuotation.LineNumberSeed;
+                lim = new clsLineItemMaster(number);
+            }
+
+            newTopInfo = SetNextLIM(lim, context != ConfigurationSessionContexts.EditLine, out wasBooked, out specialOrderStatus,
+                subconfiguratorContext != null, topInfo);
+            return lim;
+        }
+
+        /// <summary>
+        /// Reads the state the session shows for its next line: booked when its first line has an
+        /// order date, and its special order status; returns the top text naming that status for a
+        /// special order line (empty otherwise, and in a subconfigurator).
+        /// </summary>
+        public static string SetNextLIM(clsLineItemMaster lim, bool newLine, out bool wasBooked, out SpecialOrderStatus specialOrderStatus,
+            bool inSubconfigurator, string topInfo)
+        {
+            var first = lim.FirstLineOrNull;
+            wasBooked = first != null && first.StartOrderDate != DateTime.MinValue;
+            specialOrderStatus = first == null ? SpecialOrderStatus.None : first.specialOrderStatus;
+
+            if (inSubconfigurator || specialOrderStatus == SpecialOrderStatus.None)
+            {
+                return string.Empty;
+            }
+
+            return string.Format(Resources.Strings.SpecialOrderLineTopInfo, topInfo, specialOrderStatus);
+        }
+
+        /// <summary>
+        /// Keeps the answer the user gave as a suggested change of the workflow being tracked (a
+        /// later answer to the same question replaces it); nothing while tracking is off or
+        /// paused, for an answer already selected, or while single or selected units are shown.
+        /// </summary>
+        public static void TrackEditsForGlobalChanges(UserConfigurationChangeManager changes, MultiBrandDataAccess allDataAccess, QuestionInformation question,
+            bool typedAnswer, string answerText, bool alreadySelected, AnswerTag sourceAnswer, AWindowGroup windowGroup, bool inSingleOrMultiUnitMode,
+            bool fromReplay)
+        {
+            if (changes == null || changes.TrackedWorkflow == UserConfigurationChangeWorkflows.None || changes.Paused ||
+                alreadySelected || inSingleOrMultiUnitMode)
+            {
+                return;
+            }
+
+            var questionName = question.Question != null ? question.Question.BackendName : question.QuestionText;
+            changes.SuggestedChanges.RemoveAll(c => c.Workflow == changes.TrackedWorkflow && c.BrandID == question.BrandID && c.Question == questionName);
+            changes.SuggestedChanges.Add(new UserConfigurationChange
+            {
+                Workflow = changes.TrackedWorkflow,
+                BrandID = question.BrandID,
+                Question = questionName,
+                Answer = typedAnswer ? answerText : sourceAnswer.Answer.BackendName,
+            });
+        }
+
+        /// <summary>
+        /// Pairs each message with the shown question it is about (its source question or
+        /// dimension; a conflict notification with the question being answered). The question that
+        /// triggered the conflict notifications is the one being answered when there are some.
+        /// </summary>
+        public static void BuildQuestionLimitationList(List<Tuple<QuestionInformation, Limitations>> questionLimitations,
+            out QuestionInformationForReselection questionThatTriggeredConflictNotifications, QuestionInformationForReselection questionBeingAnswered,
+            AWindowGroup windowGroup, List<QuestionSectionInformation> questionSections, LimitationList allMessages, LimitationList conflictNotificationMessages)
+        {
+            questionLimitations.Clear();
+            questionThatTriggeredConflictNotifications = conflictNotificationMessages.Count > 0 ? questionBeingAnswered : null;
+            if (questionSections == null)
+            {
+                return;
+            }
+
+            var shown = QuestionSectionInformation.EnumerateQuestions(questionSections).ToList();
+            foreach (var limitation in allMessages)
+            {
+                Question source = conflictNotificationMessages.Contains(limitation) && questionBeingAnswered != null
+                    ? questionBeingAnswered.SelectedQuestion
+                    : limitation.ReferenceToSource as Question;
+                if (source == null)
+                {
+                    continue;
+                }
+
+                var question = shown.FirstOrDefault(q => ReferenceEquals(q.Question, source) || ReferenceEquals(q.Dimension, source) ||
+                    (q.Question ?? q.Dimension) != null && (q.Question ?? q.Dimension).BackendName == source.BackendName);
+                if (question != null)
+                {
+                    questionLimitations.Add(Tuple.Create(question, limitation));
+                }
+            }
+        }
+
+        /// <summary>
+        /// The answers offered for a shown question or dimension, the invisible ones only when
+        /// asked, in their order. With displayUnansweredAnswer an empty tag comes first and is the
+        /// selected one; otherwise the tag of the current answer is (null when none is chosen).
+        /// </summary>
+        public static IEnumerable<AnswerTag> GetAnswerTagsForQuestion(QuestionInformation questionInfo, bool displayUnansweredAnswer,
+            bool includeInvisibleAnswers, out AnswerTag selectedAnswer, ConfigurationSessionParameters configInfo, ConfigurationSessionContexts context,
+            bool productSelectionIsForChangeWorkflow, QuestionSectionInformation productSelectionSection, NumericDisplayParameters numericDisplayParameters,
+            ProductTreeInfo currentProductTree, List<QuickCode> quickcodesThatSetProperties)
+        {
+            var tags = new List<AnswerTag>();
+            selectedAnswer = null;
+            if (displayUnansweredAnswer)
+            {
+                selectedAnswer = new AnswerTag(null);
+                tags.Add(selectedAnswer);
+            }
+
+            Question question = (Question)questionInfo.Dimension ?? questionInfo.Question;
+            if (question == null)
+            {
+                return tags;
+            }
+
+            foreach (Answer answer in question.Answers.Cast<Answer>().OrderBy(a => a.Order))
+            {
+                if (!answer.Visible && !includeInvisibleAnswers)
+                {
+                    continue;
+                }
+
+                var tag = new AnswerTag(answer);
+                tags.Add(tag);
+                if (!displayUnansweredAnswer && answer == question.CurrentAnswer)
+                {
+                    selectedAnswer = tag;
+                }
+            }
+
+            return tags;
         }
     }
 }
