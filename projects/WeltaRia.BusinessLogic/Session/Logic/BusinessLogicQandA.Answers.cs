@@ -277,6 +277,17 @@ namespace WeltaRia.BusinessLogic
             return windowIDs;
         }
 
+        /// <summary>
+        /// Product selection in DEC mode changes the product of the one selected window set; that
+        /// is not done in a subconfigurator. The change link is offered on the same terms.
+        /// </summary>
+        public static void DetermineIfChangeWorkflowPermitted(AWindowGroup windowGroup, AWindowset selectedWindowset, bool inSubconfigurator,
+            bool selectedQandAForUnits, out bool productSelectionIsForChangeWorkflow, out bool showChangeWorkflowLink)
+        {
+            productSelectionIsForChangeWorkflow = selectedWindowset != null && !inSubconfigurator;
+            showChangeWorkflowLink = productSelectionIsForChangeWorkflow;
+        }
+
         /// <summary>The windows of the group (sub units included) that hold the shown question or dimension, by backend name.</summary>
         private static void GetWindowsForQuestion(QuestionInformation question, AWindowGroup windowGroup, out WindowList windows, out List<Guid> windowIDs)
         {

@@ -1,6 +1,8 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using TormeVex;
+using TormeVex.PerformanceData;
 using TormeVex.Quotation;
 
 namespace WeltaRia.BusinessLogic
@@ -182,6 +184,48 @@ namespace WeltaRia.BusinessLogic
             }
 
             return tags;
+        }
+
+        /// <summary>
+        /// Records a finished line: the session's finish time and brand, the time spent on an
+        /// edited line, and the line's configure record with its clicks and keystrokes (when a
+        /// recorder is set). The favorite used for the line is not carried to the next one.
+        /// </summary>
+        public static void PerformUnitFinishMetrics(FinishTypes finishType, AWindowGroup windowGroup, DateTime configurationStartTime,
+            ConfigurationSessionContexts context, ConfigurationSessionParameters configInfo, int numAnswerClicks, int numNavClicks,
+            int numAnswerKeyStrokes, int numNavKeyStrokes, InitialConfigurationMethods initialConfigurationMethod,
+            ref bool useMyFavoriteToConfigureLine, ref bool fromEdit, ref bool wasNew, ref bool forFinish)
+        {
+            fromEdit = context == ConfigurationSessionContexts.EditLine;
+            wasNew = !fromEdit;
+            forFinish = finishType == FinishTypes.FinishAndExit;
+
+            var finished = DateTime.Now;
+            var brandID = windowGroup.DataAccess.CurrentBrandID;
+            var info = configInfo.ConfigurationSessionPerformanceInfo;
+            if (info != null)
+            {
+                info.ConfigurationFinishedTime = finished;
+                info.BrandID = brandID;
+            }
+
+            var recorder = AddPerformanceDataStatic.AddPerformanceDataObject;
+            if (recorder != null)
+            {
+                var sessionID = info != null ? info.ConfigurationSessionID : Guid.Empty;
+                if (fromEdit)
+                {
+                    recorder.InsertConfiguratorPerformanceRecordTimed(configurationStartTime, finished, TimedInfoOperation.OnEditCompleted,
+                        true, ConfiguratorTypes.WindowAndDoor, finishType.ToString(), sessionID, true, brandID);
+                }
+
+                recorder.InsertPerformanceRecordOperationTotals(OperationType.Configure, true, ConfiguratorTypes.WindowAndDoor, null, false,
+                    string.Format("{0} answer clicks, {1} navigation clicks, {2} answer keystrokes, {3} navigation keystrokes, {4}, favorite {5}",
+                        numAnswerClicks, numNavClicks, numAnswerKeyStrokes, numNavKeyStrokes, initialConfigurationMethod, useMyFavoriteToConfigureLine),
+                    brandID);
+            }
+
+            useMyFavoriteToConfigureLine = false;
         }
     }
 }
