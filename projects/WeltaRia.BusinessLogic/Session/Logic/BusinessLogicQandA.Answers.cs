@@ -259,7 +259,7 @@ namespace WeltaRia.BusinessLogic
             return true;
         }
 
-        /// <summary>The IDs of the units a question is shown for: the windows that hold it, or the selected mulls of its orientation.</summary>
+        /// <summary>The IDs of the units a question is shown for: those it was generated for, else the windows that hold it, or the selected mulls for a mull question.</summary>
         public static List<Guid> GetUnitIDsForQuestionInformation(QuestionInformation question, AWindowGroup windowGroup,
             List<Guid> selectedHorizontalMullIDs, List<Guid> selectedVerticalMullIDs, int count)
         {
@@ -269,6 +269,11 @@ namespace WeltaRia.BusinessLogic
                 mullIDs.AddRange(selectedVerticalMullIDs ?? new List<Guid>());
                 mullIDs.AddRange(selectedHorizontalMullIDs ?? new List<Guid>());
                 return mullIDs;
+            }
+
+            if (question.UnitIDs != null)
+            {
+                return question.UnitIDs;
             }
 
             WindowList windows;
@@ -288,7 +293,7 @@ namespace WeltaRia.BusinessLogic
             showChangeWorkflowLink = productSelectionIsForChangeWorkflow;
         }
 
-        /// <summary>The windows of the group (sub units included) that hold the shown question or dimension, by backend name.</summary>
+        /// <summary>The windows of the group (sub units included) the question is shown for that hold it (by backend name).</summary>
         private static void GetWindowsForQuestion(QuestionInformation question, AWindowGroup windowGroup, out WindowList windows, out List<Guid> windowIDs)
         {
             windows = new WindowList();
@@ -297,6 +302,11 @@ namespace WeltaRia.BusinessLogic
             {
                 foreach (var window in EnumerateThroughUnits(windowset, true))
                 {
+                    if (question.UnitIDs != null && !question.UnitIDs.Contains(window.ID))
+                    {
+                        continue;
+                    }
+
                     var holds = question.Dimension != null
                         ? window.Dimensions != null && window.Dimensions[question.Dimension.BackendName] != null
                           || windowset.Dimensions[question.Dimension.BackendName] != null
