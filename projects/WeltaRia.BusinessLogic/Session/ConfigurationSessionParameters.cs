@@ -83,7 +83,7 @@ namespace WeltaRia.BusinessLogic
         public bool KeepOverrideCustomerPricing { get; private set; }
         public ConfiguratorVersionInfo VersionInfo { get; private set; }
         public bool IsDealerQuoteLine { get; private set; }
-        public int NextMinorLineNumber { get; private set; }
+        public int NextMinorLineNumber { get; set; }
         public bool NoClientStockUnits { get; private set; }
         public bool AddingStandard { get; private set; }
         public bool AddingWindowSetStandard { get; private set; }

@@ -227,5 +227,36 @@ namespace WeltaRia.BusinessLogic
 
             useMyFavoriteToConfigureLine = false;
         }
+
+        /// <summary>The next line numbered in the session comes after the lines of the one just generated.</summary>
+        public static void UpdateNextMinorLineNumber(ConfigurationSessionParameters configInfo, clsLineItemMaster generatedLim)
+        {
+            foreach (var line in generatedLim.LineItems)
+            {
+                configInfo.NextMinorLineNumber = Math.Max(configInfo.NextMinorLineNumber, line.Number + 1);
+            }
+        }
+
+        /// <summary>
+        /// The quote takes the product groups of the finished line; when that adds one, the
+        /// session's full product tree (filtered by them) is to be made again.
+        /// </summary>
+        public static void PerformUnitFinishFilteringUpdates(ConfigurationSessionParameters configInfo, clsLineItemMaster completedLIM, out bool clear)
+        {
+            clear = false;
+            if (configInfo.Quote == null)
+            {
+                return;
+            }
+
+            foreach (var productGroup in completedLIM.AssociatedProductGroups)
+            {
+                if (!configInfo.Quote.AssociatedProductGroups.Contains(productGroup))
+                {
+                    configInfo.Quote.AssociatedProductGroups.Add(productGroup);
+                    clear = true;
+                }
+            }
+        }
     }
 }
