@@ -23,7 +23,7 @@ namespace WeltaRia.BusinessLogic
             var windowIDs = parameters.SelectedWindows.Cast<AWindow>().Select(w => w.ID).ToList();
 
             var lineQuestions = new List<QuestionInformation>();
-            if (!parameters.SelectedQandAForUnits)
+            if (!parameters.InSelectedUnitMode)
             {
                 foreach (Dimension dimension in windowGroup.Dimensions.Where(d => d.Visible))
                 {

@@ -22,7 +22,7 @@ namespace WeltaRia.BusinessLogic
             SelectedWindowIDs = selectedWindowIDs;
             SelectedWindows = selectedWindows;
             WindowGroup = windowGroup;
-            SelectedQandAForUnits = selectedQandAForUnits;
+            InSelectedUnitMode = selectedQandAForUnits;
             SelectedWindowSetIDs = selectedWindowSetIDs;
             ForceDiffersBreakoutsForQuestions = forceDiffersBreakoutsForQuestions;
             WindowVisualIndicators = windowVisualIndicators;
@@ -34,7 +34,7 @@ namespace WeltaRia.BusinessLogic
         public List<Guid> SelectedWindowIDs { get; set; }
         public WindowList SelectedWindows { get; set; }
         public AWindowGroup WindowGroup { get; set; }
-        public bool SelectedQandAForUnits { get; set; }
+        public bool InSelectedUnitMode { get; set; }
         public List<Guid> SelectedWindowSetIDs { get; set; }
         public List<Guid> ForceDiffersBreakoutsForQuestions { get; set; }
         public Dictionary<AWindow, VisualIndicator> WindowVisualIndicators { get; set; }
