@@ -40,7 +40,8 @@ namespace WeltaRia.BusinessLogic.Tests
             return group;
         }
 
-        private static List<QuestionSectionInformation> Generate(WindowGroup group, IEnumerable<Window> selected, List<Guid> forceDiffers = null)
+        private static List<QuestionSectionInformation> Generate(WindowGroup group, IEnumerable<Window> selected, List<Guid> forceDiffers = null,
+            bool inSelectedUnitMode = true)
         {
             var windows = new WindowList();
             foreach (var window in selected)
@@ -48,7 +49,7 @@ namespace WeltaRia.BusinessLogic.Tests
                 windows.Add(window);
             }
 
-            var parameters = new GenerateDecModeQandAParams(windows.Select(w => w.ID).ToList(), windows, group, null, null, null, true,
+            var parameters = new GenerateDecModeQandAParams(windows.Select(w => w.ID).ToList(), windows, group, null, null, null, inSelectedUnitMode,
                 group.WindowSets.Cast<AWindowset>().Select(s => s.ID).ToList(), null, null, null, forceDiffers ?? new List<Guid>(), null, null,
                 new MullList(), new MullList(), null, null, -1, null, null, null, false, false, false, false, false, false);
             return BusinessLogicQandA.GenerateDECModeQandA(parameters);
@@ -85,6 +86,15 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Equal("Tan", ColorOf(first));
             Assert.Equal("Tan", ColorOf(second));
             Assert.False(Choose(common, Tan, group));
+
+            var height = new Dimension { BackendName = "Height", DisplayName = "Height", QuestionType = QuestionTypes.Answer };
+            height.Answers.Add(White);
+            group.Dimensions.Add(height);
+            var lineDimension = Generate(group, new[] { first, second }, null, false).First().SubQuestions.Single();
+            Assert.Equal(QuestionClass.CommonDimension, lineDimension.QuestionClass);
+            Assert.True(Choose(lineDimension, White, group));
+            Assert.Same(White, height.CurrentAnswer);
+            group.Dimensions.Clear();
 
             var onlyFirst = Generate(group, new[] { first }).Single().SubQuestions.Single();
             Assert.Equal(QuestionClass.WindowQuestion, onlyFirst.QuestionClass);

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using TormeVex;
 using TormeVex.PerformanceData;
+using WeltaRia.CommonQAManagement;
 
 namespace WeltaRia.BusinessLogic
 {
@@ -58,7 +59,8 @@ namespace WeltaRia.BusinessLogic
 
         /// <summary>
         /// Applies a chosen answer to the question or dimension shown, on every window that holds
-        /// it (a grille app question through the windows' grille apps). doOutput is set when
+        /// it (a group dimension on the group, a grille app question through the windows' grille
+        /// apps). doOutput is set when
         /// something changed; a dimension's change asks for the window sets to be refreshed.
         /// </summary>
         public static void ApplyMultiChoiceNonProductSelectionAnswer(QuestionInformation question, AnswerTag sourceAnswer, ref bool doOutput,
@@ -81,7 +83,9 @@ namespace WeltaRia.BusinessLogic
             if (question.Dimension != null)
             {
                 targetDimension = question.Dimension.BackendName;
-                changed = ApplyDimensionToWS(windowGroup, question.Dimension, windows, windowIDs, -1, answerID, answeredBy);
+                changed = question.QuestionClass == QuestionClass.CommonDimension
+                    ? new Applicator(windowGroup).ApplyDimensionToWindowList(question.Dimension, answerID, windows, null, answeredBy)
+                    : ApplyDimensionToWS(windowGroup, question.Dimension, windows, windowIDs, -1, answerID, answeredBy);
                 sendWindowSetRefreshMessage = sendWindowSetRefreshMessage || changed;
             }
             else if (question.Question != null)
