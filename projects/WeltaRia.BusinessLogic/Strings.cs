@@ -85,5 +85,6 @@ namespace WeltaRia.BusinessLogic.Resources
         public static string CannotDeleteTheOnlyUnit { get { return ResourceManager.GetString("CannotDeleteTheOnlyUnit"); } }
 
         public static string AssessmentAnswerNotApplied { get { return ResourceManager.GetString("AssessmentAnswerNotApplied"); } }
+        public static string SpecialOrderLineTopInfo { get { return ResourceManager.GetString("SpecialOrderLineTopInfo"); } }
     }
 }
