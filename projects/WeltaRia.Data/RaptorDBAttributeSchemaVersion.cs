@@ -4,6 +4,7 @@ namespace WeltaRia.Data
     public enum RaptorDBAttributeSchemaVersion
     {
         None,
-        Original
+        Original,
+        SimpleDate
     }
 }

@@ -92,6 +92,12 @@ namespace RaptorDB
         protected ARaptorDBString(string path, bool readOnly) : base(path, readOnly)
         {
         }
+
+        /// <summary>Stores a text value (as UTF-8).</summary>
+        public void Set(string key, string value)
+        {
+            Set(key, System.Text.Encoding.UTF8.GetBytes(value));
+        }
     }
 
     /// <summary>A store of byte values by text key of up to 32-bit hashed length.</summary>
