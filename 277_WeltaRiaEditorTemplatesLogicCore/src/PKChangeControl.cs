@@ -31,7 +31,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore {
             m_gUserID = userID;
             FENMEROUserName = userName;
             m_oDA = dataAccess;
-            WindowsUserName = WindowsIdentity.GetCurrent().Name.Split('\\')[1];
+            WindowsUserName = WindowsIdentity.GetCurrent().Name.Split('\\').Last(); // the name after the domain (Mono gives the name alone)
             // -1 means no comment row exists yet. SaveChangeControlChange creates one on the first
             // logged change.
             m_iCommentID = -1;

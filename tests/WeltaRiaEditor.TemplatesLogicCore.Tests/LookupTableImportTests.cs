@@ -1,0 +1,95 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Runtime.Remoting.Messaging;
+using System.Runtime.Remoting.Proxies;
+using WeltaRiaEditor.Data;
+using Xunit;
+
+namespace WeltaRiaEditor.TemplatesLogicCore.Tests
+{
+    public class LookupTableImportTests
+    {
+        private const string ExportedTable =
+            "<PKLookupTables UseType=\"PriceMod\" LookupType=\"AttributeRule\">" +
+            "<PKLookupTable LookupTableID=\"5\" Name=\"{0}\">" +
+            "<Rows><Row><Cell>1.5</Cell></Row></Rows></PKLookupTable></PKLookupTables>";
+
+        /// <summary>The editor's data access as the import sees it: each call is kept; a new table's group and ID come back as the database gives them.</summary>
+        private class RecordingDataAccess : RealProxy
+        {
+            public readonly List<IMethodCallMessage> Calls = new List<IMethodCallMessage>();
+            public readonly HashSet<string> UsedNames = new HashSet<string>();
+
+            public RecordingDataAccess() : base(typeof(IEditorDataAccess)) { }
+
+            public override IMessage Invoke(IMessage msg)
+            {
+                var call = (IMethodCallMessage)msg;
+                Calls.Add(call);
+                object[] args = call.Args;
+                Type returnType = ((System.Reflection.MethodInfo)call.MethodBase).ReturnType;
+                object result = returnType.IsValueType && returnType != typeof(void) ? Activator.CreateInstance(returnType) : null;
+                switch (call.MethodName)
+                {
+                    case "IsRuleLookupNameAvailable":
+                        result = !UsedNames.Contains((string)args[2]);
+                        break;
+                    case "AddRuleLookupAttributesGroup":
+                        args[1] = 77;
+                        break;
+                    case "AddRuleLookupTable":
+                        ((RuleLookup)args[0]).ID = 12;
+                        result = true;
+                        break;
+                }
+                return new ReturnMessage(result, args, args.Length, call.LogicalCallContext, call);
+            }
+
+            public object Arg(string method, int index)
+            {
+                return Calls.Single(c => c.MethodName == method).Args[index];
+            }
+        }
+
+        private static string Import(RecordingDataAccess dataAccess, string tableName, out LookupTableImportExportManager manager)
+        {
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".xml");
+            File.WriteAllText(file, string.Format(ExportedTable, tableName));
+            var editorDataAccess = (IEditorDataAccess)dataAccess.GetTransparentProxy();
+            manager = new LookupTableImportExportManager(RuleLookupUseTypes.PriceMod, RuleLookupTypes.AttributeRule,
+                new PKChangeControl(1, Guid.NewGuid(), "ann", editorDataAccess), Guid.NewGuid(), "ann", editorDataAccess, null, null);
+            return manager.ImportNewLookupTables(new[] { file });
+        }
+
+        [Fact]
+        public void AnImportedTableIsSavedAsANewTableWithItsRowsInItsNewGroupAndLogged()
+        {
+            var dataAccess = new RecordingDataAccess();
+            LookupTableImportExportManager manager;
+
+            Assert.Null(Import(dataAccess, "Widths", out manager));
+
+            Assert.Equal("Widths", dataAccess.Arg("AddRuleLookupAttributesGroup", 0));
+            Assert.Equal(77, ((RuleLookup)dataAccess.Arg("AddRuleLookupTable", 0)).GroupID);
+            var records = (RuleLookupAttrRecordList)dataAccess.Arg("AddRuleLookupAttrRecordList", 0);
+            Assert.Equal(77, records.Single().GroupID);
+            Assert.Equal("1.5", records.Single().AttrValue);
+            Assert.Equal(12, manager.ImportedRecords.Single().ID);
+            Assert.Equal("Lookup table 12 - Widths was created by importing lookup table 5.", dataAccess.Arg("SaveChangeControlChange", 5));
+        }
+
+        [Fact]
+        public void ANameInUseOrWithSpecialCharactersIsRefusedBeforeAnythingIsSaved()
+        {
+            var dataAccess = new RecordingDataAccess();
+            dataAccess.UsedNames.Add("Widths");
+            LookupTableImportExportManager manager;
+
+            Assert.Equal(Strings.TheNameAlreadyExists, Import(dataAccess, "Widths", out manager));
+            Assert.Equal(Strings.TheNameCantHaveSpecialCharacters, Import(dataAccess, "Widths/Heights", out manager));
+            Assert.DoesNotContain(dataAccess.Calls, c => c.MethodName.StartsWith("Add"));
+        }
+    }
+}
