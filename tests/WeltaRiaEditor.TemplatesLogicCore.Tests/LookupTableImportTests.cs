@@ -14,7 +14,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
         private const string ExportedTable =
             "<PKLookupTables UseType=\"PriceMod\" LookupType=\"AttributeRule\">" +
             "<PKLookupTable LookupTableID=\"5\" Name=\"{0}\">" +
-            "<Rows><Row><Cell>1.5</Cell></Row></Rows></PKLookupTable></PKLookupTables>";
+            "<Rows>{1}</Rows></PKLookupTable></PKLookupTables>";
 
         /// <summary>The editor's data access as the import sees it: each call is kept; a new table's group and ID come back as the database gives them.</summary>
         private class RecordingDataAccess : RealProxy
@@ -53,10 +53,10 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
             }
         }
 
-        private static string Import(RecordingDataAccess dataAccess, string tableName, out LookupTableImportExportManager manager)
+        private static string Import(RecordingDataAccess dataAccess, string tableName, out LookupTableImportExportManager manager, int rows = 1)
         {
             string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".xml");
-            File.WriteAllText(file, string.Format(ExportedTable, tableName));
+            File.WriteAllText(file, string.Format(ExportedTable, tableName, string.Concat(Enumerable.Repeat("<Row><Cell>1.5</Cell></Row>", rows))));
             var editorDataAccess = (IEditorDataAccess)dataAccess.GetTransparentProxy();
             manager = new LookupTableImportExportManager(RuleLookupUseTypes.PriceMod, RuleLookupTypes.AttributeRule,
                 new PKChangeControl(1, Guid.NewGuid(), "ann", editorDataAccess), Guid.NewGuid(), "ann", editorDataAccess, null, null);
@@ -81,7 +81,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
         }
 
         [Fact]
-        public void ANameInUseOrWithSpecialCharactersIsRefusedBeforeAnythingIsSaved()
+        public void ANameInUseOrWithSpecialCharactersOrDuplicateRowsAreRefusedBeforeAnythingIsSaved()
         {
             var dataAccess = new RecordingDataAccess();
             dataAccess.UsedNames.Add("Widths");
@@ -89,6 +89,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
 
             Assert.Equal(Strings.TheNameAlreadyExists, Import(dataAccess, "Widths", out manager));
             Assert.Equal(Strings.TheNameCantHaveSpecialCharacters, Import(dataAccess, "Widths/Heights", out manager));
+            Assert.Contains(PKToolsBusinessLogic.Strings.MessageLookupTableDuplicateRows, Import(dataAccess, "Heights", out manager, 2));
             Assert.DoesNotContain(dataAccess.Calls, c => c.MethodName.StartsWith("Add"));
         }
     }
