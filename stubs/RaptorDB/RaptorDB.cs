@@ -1,4 +1,4 @@
-// Stand-in for the RaptorDB key-value store (not served): the members WeltaRia.Data calls. A
+// Stand-in for the RaptorDB key-value store (not served): the members WeltaRia.Data and the editor call. A
 // store is one file (the given path + ".rdb") of keys and byte values, read when it opens and
 // written back by Shutdown or Dispose unless it was opened read-only.
 using System;
