@@ -1,4 +1,4 @@
-// Stand-in for the RaptorDB key-value store (not served): the members WeltaRia.Data calls. A
+// Stand-in for the RaptorDB key-value store (not served): the members WeltaRia.Data and the editor call. A
 // store is one file (the given path + ".rdb") of keys and byte values, read when it opens and
 // written back by Shutdown or Dispose unless it was opened read-only.
 using System;
@@ -91,6 +91,12 @@ namespace RaptorDB
     {
         protected ARaptorDBString(string path, bool readOnly) : base(path, readOnly)
         {
+        }
+
+        /// <summary>Stores a text value (as UTF-8).</summary>
+        public void Set(string key, string value)
+        {
+            Set(key, System.Text.Encoding.UTF8.GetBytes(value));
         }
     }
 
