@@ -305,7 +305,7 @@ Partial Public Class BillOfMaterials_Screens
                                             PartNumber = "B1305"
                                             PartName = "Cross Brace"
                                             PartDescription = BOM_CreatePartDescription(PartName)
-                                            ComboLengths_RailTBrace = CSSharedFunctions.CustomString("CalcCombo_CrossBrace", oWindow.ParentCommon, oWindow,,,,,,,, "0.0", True)
+                                            ComboLengths_RailTBrace = CSSharedFunctions.CustomValue("CalcCombo_CrossBrace", oWindow.ParentCommon, oWindow)
 
 
                                         Case "LeftSide", "RightSide"

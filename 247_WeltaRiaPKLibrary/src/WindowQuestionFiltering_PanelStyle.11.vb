@@ -270,7 +270,7 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
         Dim vistaLuxeAL As Boolean = CC_IsVistaLuxeAL(SourceWindow)
         Dim vivante As Boolean = CC_IsVivante(SourceWindow)
         Dim pivotDoor As Boolean = CC_IsPivotDoor(SourceWindow)
-        Dim isComp As Boolean = (SourceWindow.BaseProductType = BaseProductTypes.Complementary)
+        Dim isComp As Boolean = (SourceWindow.BaseProductType = ProductTypes.Complementary)
         Dim StickingAndBoxHinging As String = ""
         Dim oPriceItem As Window
 

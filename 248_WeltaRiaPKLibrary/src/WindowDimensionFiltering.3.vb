@@ -96,7 +96,7 @@ Partial Public Class WindowDimensionFiltering : Inherits WeltaRia.VSAPKLibrary
         End If
 
         ' This result is also reused in the transom branches to return "XX" rather than "X".
-        bIsWELROTECEyebrowHalfRound = IsWELROTECEyebrowHalfRound(SourceWindow)
+        bIsWELROTECEyebrowHalfRound = IsKVWEyebrowHalfRound(SourceWindow)
         If bIsWELROTECEyebrowHalfRound = True Then
             SquareOut = WindowTypes.UT12
         End If

@@ -27,7 +27,7 @@ Partial Public Class WindowDimensionFiltering
             If Style = "Configure Panel Style" Then
                 'Check if any stile sub-unit of the window has intermediate stiles
                 Dim oWin As AWindow
-                For Each oWin In CommonConstants.FindSubUnits(SourceWindow)
+                For Each oWin In CommonConstants.FindSubUnits(SourceWindow, "")
                     If oWin.SubUnitType = SubUnitTypes.Stile Then
                         oStyleQuestion = oWin.QuestionGroups("General Sash Or Slab Options")
                         If Not oStyleQuestion Is Nothing Then

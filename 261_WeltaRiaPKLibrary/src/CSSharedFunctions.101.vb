@@ -375,14 +375,14 @@ Partial Public Class CSSharedFunctions
     Public Shared Function DynamicDefaulting_IsDynamicDefaultingAllowed_Question(ByRef oQ As Question, ByVal SourceWindow As Window, ByVal iVersion As Integer) As Boolean   ' D2551
         Return DynamicDefaulting_IsDynamicDefaultingAllowed(oQ, SourceWindow, iVersion)
     End Function
-    Public Shared Function DynamicDefaulting_IsDynamicDefaultingAllowed(ByRef oQ As Question, ByVal SourceWindow As Window, Optional ByVal iVersion As Integer = 0) As Boolean
+    Public Shared Function DynamicDefaulting_IsDynamicDefaultingAllowed(ByRef oQ As Question, ByVal SourceWindow As AWindow, Optional ByVal iVersion As Integer = 0) As Boolean
         ' Hidden questions, and select questions with fewer than two visible answers, are never
         ' defaulted. Or and And do not short-circuit, so VisibleAnswerCount is called for every
         ' question type that reaches that term.
         If oQ Is Nothing OrElse SourceWindow Is Nothing OrElse Not oQ.Visible OrElse ((oQ.QuestionType = QuestionTypes.MultiSelect Or oQ.QuestionType = QuestionTypes.SingleSelect) And oQ.Answers.VisibleAnswerCount() < 2) Then Return False
         Return DynamicDefaulting_IsDynamicDefaultingAllowed_FinalCheck(SourceWindow, oQ.BackendName, oQ.AnsweredBy, oQ.CurrentAnswer, oQ.PreferredAnswer, iVersion)
     End Function
-    Public Shared Function DynamicDefaulting_IsDynamicDefaultingAllowed(ByRef oDim As Dimension, ByVal SourceWindow As Window, Optional ByVal iVersion As Integer = 0) As Boolean
+    Public Shared Function DynamicDefaulting_IsDynamicDefaultingAllowed(ByRef oDim As Dimension, ByVal SourceWindow As AWindow, Optional ByVal iVersion As Integer = 0) As Boolean
         If oDim Is Nothing OrElse SourceWindow Is Nothing OrElse Not oDim.Visible OrElse ((oDim.QuestionType = QuestionTypes.MultiSelect Or oDim.QuestionType = QuestionTypes.SingleSelect) And oDim.Answers.VisibleAnswerCount() < 2) Then Return False
         Return DynamicDefaulting_IsDynamicDefaultingAllowed_FinalCheck(SourceWindow, oDim.BackendName, oDim.AnsweredBy, oDim.CurrentAnswer, oDim.PreferredAnswer, iVersion)
     End Function

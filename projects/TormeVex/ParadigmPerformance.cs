@@ -3,7 +3,7 @@ using System.Diagnostics;
 namespace TormeVex
 {
     /// <summary>A named timer the program and the PK libraries start and stop around a piece of work.</summary>
-    public class ParadigmPerformance
+    public partial class ParadigmPerformance
     {
         private readonly Stopwatch m_Watch = new Stopwatch();
 

@@ -535,6 +535,7 @@ namespace WeltaRia
         WindquestSingleHungCasementCombo,
         WoodDoubleHungBay,
         WoodSingleHungBay,
-        ufNone
+        ufNone,
+        Complementary
     }
 }

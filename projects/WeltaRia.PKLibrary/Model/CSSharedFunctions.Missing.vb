@@ -19,6 +19,19 @@ Partial Public Class CSSharedFunctions
         Return TimeZoneInfo.ConvertTime(Date.Now, TimeZone)
     End Function
 
+    ''' <summary>
+    ''' A question's attribute on a unit: the back-end value of its current answer (as
+    ''' GetQuestionCurrentBackEndValue reads it), "" when the group or question is missing.
+    ''' </summary>
+    Public Shared Function CC_GetQuestionAttributeFromWindow(ByVal oWindow As AWindow, ByVal strQG As String, ByVal strQ As String, Optional ByVal bCheckVisiblity As Boolean = False) As String
+        Return GetQuestionCurrentBackEndValue(oWindow, strQG, strQ, bCheckVisiblity)
+    End Function
+
+    ''' <summary>A roll forming unit: its windowset's name says so, as the other product checks read it.</summary>
+    Public Shared Function CC_IsRollforming(ByVal oWindow As Window) As Boolean
+        Return oWindow IsNot Nothing AndAlso oWindow.ParentWindowset IsNot Nothing AndAlso oWindow.ParentWindowset.Name.Contains("Rollforming")
+    End Function
+
 End Class
 
 ''' <summary>The sub-unit names FindSubUnits is given by kind.</summary>

@@ -4,6 +4,10 @@
 Public Class ADPAssignedDimensionInfo
 End Class
 
+''' <summary>The sizes a glass template gives (the screens' combination frames declare one).</summary>
+Public Class TemplateSizingInfo
+End Class
+
 ''' <summary>Units framed together in a common frame: the units (WIDs), the mulls between them and the group's name.</summary>
 Public Class FrameGroup
     Public Property WIDs As New WindowList

@@ -115,8 +115,8 @@ Public MustInherit Class NonCS_Pricing
         End Sub
     End Class
 
-    ''' <summary>The price modifiers a custom pricing condition is evaluated for, in a price book: the unit (or the sub-unit's unit), the sub-unit and the mull they are for.</summary>
-    Public Class CustomPricingConditionParam
+    ''' <summary>What a custom pricing function is run for: the price modifiers, in a price book, of the unit (or the sub-unit's unit), the sub-unit and the mull they are for.</summary>
+    Public Class CustomPricingFunctionParam
         Public Sub New(ByVal PriceMods As PriceModContainer, ByVal PriceBookID As Integer)
             Me.PriceMods = PriceMods
             Me.PriceBookID = PriceBookID
@@ -146,16 +146,20 @@ Public MustInherit Class NonCS_Pricing
         End Property
     End Class
 
+    ''' <summary>The price modifiers a custom pricing condition is evaluated for.</summary>
+    Public Class CustomPricingConditionParam
+        Inherits CustomPricingFunctionParam
+        Public Sub New(ByVal PriceMods As PriceModContainer, ByVal PriceBookID As Integer)
+            MyBase.New(PriceMods, PriceBookID)
+        End Sub
+    End Class
+
     ''' <summary>The price modifiers a custom pricing value is computed for, in a price book.</summary>
     Public Class CustomPricingValueParam
         Inherits CustomPricingConditionParam
         Public Sub New(ByVal PriceMods As PriceModContainer, ByVal PriceBookID As Integer)
             MyBase.New(PriceMods, PriceBookID)
         End Sub
-    End Class
-
-    ''' <summary>What a custom pricing function is run for.</summary>
-    Public Class CustomPricingFunctionParam
     End Class
 
     ''' <summary>One step of the pricing history: which modifier a rule set, on which unit, how and to what.</summary>
