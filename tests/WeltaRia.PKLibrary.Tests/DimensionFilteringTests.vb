@@ -76,4 +76,45 @@ Public Class DimensionFilteringTests
         Assert.ThrowsAny(Of Exception)(Sub() logic.StandardWindowsetDimensionFiltering(windowset))
     End Sub
 
+    ''' <summary>A sash kit's "Bottom Bevel" as 248's dimension filter (PK library 1012) offers it.</summary>
+    Private Shared Function KitWithBottomBevel(ByVal series As String, ByVal windowsetName As String) As Window
+        Dim unit As New Window
+        Dim asUnit As AWindow = unit
+        asUnit.SeriesName = series
+        asUnit.ParentWindowset = New Windowset With {.Name = windowsetName}
+        asUnit.Dimensions = New DimensionList
+        Dim bevel As New Dimension With {.BackendName = "Bottom Bevel", .DisplayName = "Bottom Bevel", .Visible = False}
+        For Each answer As String In {"Standard Bevel", "14 Degree", "10 Degree"}
+            bevel.Answers.Add(New Answer With {.BackendName = answer, .DisplayName = answer, .Visible = False})
+        Next
+        asUnit.Dimensions.Add(bevel)
+        Return unit
+    End Function
+
+    <Fact>
+    Public Sub ASashKitsBottomBevelDefaultsToTheStandardFourteenDegreeBevelAndOnlyClassicAndUltraKitsAreHeldToIt()
+        Dim filtering = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1012", "WindowDimensionFiltering", 0), WindowDimensionFiltering)
+        Dim visibleAnswers = Function(unit As Window) unit.Dimensions("Bottom Bevel").Answers.Where(Function(a) a.Visible).Select(Function(a) a.BackendName).ToArray()
+
+        Dim classic = KitWithBottomBevel("Classic Series", "Double Hung Sash Kit")
+        filtering.FilterBottomBevel(classic)
+        Dim bevel = classic.Dimensions("Bottom Bevel")
+        Assert.True(bevel.Visible)
+        Assert.Equal({"Standard Bevel"}, visibleAnswers(classic))
+        Assert.Equal("Standard Bevel (14 Degree)", bevel.Answers("Standard Bevel").DisplayName)
+        Assert.Equal(14.0F, bevel.Answers("Standard Bevel").FloatValue)
+        Assert.Same(bevel.Answers("Standard Bevel"), bevel.CurrentAnswer)
+
+        ' Another series' kit keeps its other bevels; the 14 degree answer is the standard one.
+        Dim other = KitWithBottomBevel("Heritage Series", "Double Hung Sash Kit")
+        filtering.FilterBottomBevel(other)
+        Assert.Equal({"Standard Bevel", "10 Degree"}, visibleAnswers(other))
+
+        ' A unit that is no kit (nor a jambliner-only hung unit) is left alone.
+        Dim unitOnly = KitWithBottomBevel("Classic Series", "Double Hung")
+        filtering.FilterBottomBevel(unitOnly)
+        Assert.False(unitOnly.Dimensions("Bottom Bevel").Visible)
+        Assert.Empty(visibleAnswers(unitOnly))
+    End Sub
+
 End Class

@@ -38,4 +38,39 @@ Public Class QuestionFilteringTests
         Assert.Equal("White", copied.CurrentStringValue)
     End Sub
 
+    <Fact>
+    Public Sub AStileAndRailHeadRailFollowsItsNewDepthAndAnArchedHeadAddsItsDropToTheFace()
+        Dim filter = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1009", "WindowQuestionFiltering_PanelStyle", 0), WeltaRia.PKLibrary.WindowQuestionFiltering_PanelStyle)
+        Dim headRail As New Window
+        Dim asRail As AWindow = headRail
+        asRail.SubUnitType = SubUnitTypes.Stile_And_Rail_Rail
+        asRail.SubUnitName = "Head Rail"
+        asRail.Width = 30
+        asRail.Dimensions = New DimensionList
+        For Each named In {New Dimension With {.BackendName = "Rail Width", .MeasurementKind = MeasurementTypes.Rail_Stile_Depth, .Value = 3},
+                           New Dimension With {.BackendName = "Rail Height", .MeasurementKind = MeasurementTypes.Height, .Value = 3},
+                           New Dimension With {.BackendName = "Top Rail Back", .MeasurementKind = MeasurementTypes.Top_Rail_Back, .Value = 3},
+                           New Dimension With {.BackendName = "Rail Radius", .Value = 25},
+                           New Dimension With {.BackendName = "Rail Face", .Value = 3}}
+            asRail.Dimensions.Add(named)
+        Next
+        Dim options As New QuestionGroup With {.BackendName = "General Sash Or Slab Options"}
+        options.Questions.Add(New Question With {.BackendName = "Head Rail Shape", .QuestionType = QuestionTypes.Standard_Question, .CurrentAnswer = New Answer With {.BackendName = "RectOutArchIn", .Visible = True}})
+        asRail.QuestionGroups.Add(options)
+        Dim depth = Function(value As Single) New Dimension With {.BackendName = "Rail Width", .MeasurementKind = MeasurementTypes.Rail_Stile_Depth, .Value = value}
+
+        filter.BeforeWindowDimensionChangeLogic_SnR(depth(4), depth(3), headRail)
+
+        Assert.Equal(4.0F, asRail.Dimensions.Item("Top Rail Back").Value)
+        Assert.Equal(4.0F, asRail.Dimensions.Item("Rail Height").Value)
+        ' A radius of 25 over the 30 wide head drops 25 - 20 = 5 below its chord.
+        Assert.Equal(9.0F, asRail.Dimensions.Item("Rail Face").Value, 3)
+
+        ' A depth of zero moves only the back of the rail.
+        filter.BeforeWindowDimensionChangeLogic_SnR(depth(0), depth(4), headRail)
+        Assert.Equal(0.0F, asRail.Dimensions.Item("Top Rail Back").Value)
+        Assert.Equal(4.0F, asRail.Dimensions.Item("Rail Height").Value)
+        Assert.Equal(9.0F, asRail.Dimensions.Item("Rail Face").Value, 3)
+    End Sub
+
 End Class
