@@ -246,7 +246,7 @@ delete from PresetSubUnitPaths where ID not in (select SubUnitPathID from Preset
         /// preset when presetID is 0 or less, or updates that ID otherwise. It writes the resulting
         /// ID back to preset.ID.
         /// </summary>
-        void AddPreset(int presetListID, int presetID, Preset preset, SqlConnection conn, SqlTransaction trans)
+        void AddPreset(int presetListID, int presetID, DoorModelPreset preset, SqlConnection conn, SqlTransaction trans)
         {
             // The transaction may be null if it was not created at a higher level and
             // passed in as a parameter. If so, create it here.

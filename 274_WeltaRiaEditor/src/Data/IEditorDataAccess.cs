@@ -3526,9 +3526,9 @@ namespace WeltaRiaEditor.Data
         NameGUIDList GetWindowQuestionNames(Guid questionGroupID, bool multiChoiceOnly, bool sortByName);
 
         /// <summary>
-        /// Each answer name maps to an array of strings.
+        /// Each answer's display name maps to its backend name.
         /// </summary>
-        KeyValuePair<string, string[]>[] GetWindowAnswerNamesForQuestion(Guid questionID);
+        KeyValuePair<string, string>[] GetWindowAnswerNamesForQuestion(Guid questionID);
 
         /// <summary>
         /// Get a list of all the available Wrapping question groups

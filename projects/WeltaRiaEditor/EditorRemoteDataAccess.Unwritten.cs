@@ -1,0 +1,1062 @@
+using System;
+using System.Collections.Generic;
+using System.Collections.ObjectModel;
+using System.Data;
+using System.Data.Common;
+using System.Data.SqlClient;
+using System.Threading.Tasks;
+using ZALDETIA.ClientDiscounts;
+using TormeVex;
+using TormeVex.Brands;
+using TormeVex.CommonExceptions;
+using TormeVex.MarketingTexts;
+using TormeVex.NameValue;
+using static TormeVex.NameValue.DiscountCode;
+using TormeVex.NFRC;
+using TormeVex.PKConformanceRules;
+using TormeVex.ProductGroups;
+using WeltaRia;
+using WeltaRia.Discounts;
+using WeltaRia.QuestionAnswerLogic.ManualMullMappings;
+using WeltaRia.QuestionAnswerLogic.ProductListQuestionMapping;
+using WeltaRia.QuestionAnswerLogic.StandardSizeRecommendation;
+using WeltaRiaEditor.ClientDiscounts;
+using WeltaRiaEditor.DoorModels;
+using WeltaRiaEditor.ImportStepSets;
+using WeltaRiaEditor.ManufacturerBrands;
+using WeltaRiaEditor.ProductLists;
+using WeltaRiaEditor.Templates;
+using WeltaRiaNet.EntryDoors;
+using WeltaRiaNet.EntryDoors.DoorEdml;
+using WeltaRiaNet.EntryDoors.EDMLData;
+using WeltaRiaNet.EntryDoors.EDMLData.DoorEdml;
+using WeltaRiaNet.Grilles;
+using WeltaRiaNet.Looks;
+using ZALDETIA.PricingBom;
+using ZALDETIA.Touchquote.Edit.Core.Models;
+
+namespace WeltaRiaEditor.Data
+{
+    /// <summary>
+    /// The members of IEditorDataAccess that are in no piece of 274's EditorRemoteDataAccess. README
+    /// row 274 names those that first-commit callers call (in parts not yet built); each is to be
+    /// written over the pieces' connection and SQL style when its caller comes into the build.
+    /// </summary>
+    public partial class EditorRemoteDataAccess
+    {
+        public void AddEditFullyConfiguredQuickCode(clsQuickCode QuickCode)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void AddEditGrilleApp(GrilleAppRecord grilleApp)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void AddEditGrillePatternRecord(GrillePatternRecord grillePatternRecord)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool AddEditLimitation(Limitation oLimitation)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool AddEditLimitationValue(LimitationValue oLimitationValue)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void AddEditQuickCode(clsQuickCode QuickCode)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool AddGrilleAppToWindow(GenericIDToIDList lGrilleAppToWindow)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool AddGrillePatternToWindow(GenericIDToIDList lGrillePatternToWindow)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void AddGrilleQuestionGroup()
+        {
+            throw new NotImplementedException();
+        }
+
+        public LockResult AddLock(Lock lockToAcquire)
+        {
+            throw new NotImplementedException();
+        }
+
+        public int AddPriceBook(string name)
+        {
+            throw new NotImplementedException();
+        }
+
+        public int AddProductListKeyword(string text)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void ClearGrilleAppToWindow(List<int> WindowIDs)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void ClearGrillePatternToWindow(List<int> WindowIDs)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void ClearProductListTileOrder(int productListId)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void ConvertStandardLimitationToCustom(Limitation oLimitation)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void ConvertStandardLimitationsToCustom(LimitationList oLimitations)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool CopyNFRCValuesToNewGroup(int SourceNFRCGroupID, int DestinationNFRCGroupID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public int CopyPriceBook(string name, int sourcePriceBookID, out string errorMessage)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteAndAddGrilleQuestion()
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteClientDiscount(Guid ClientID, Guid DiscountID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteDoorModel(int doorModelID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteGrilleApp(int grilleAppID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteGrillePatternAndRelations(int grillePatternID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteHoverDataForIntTables(BaseHover questionLevelHoverInformation, IEnumerable<HoverEntity<int>> dataToDelete)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteHoverDataForUniqueIdentifierTables(BaseHover questionLevelHoverInformation, IEnumerable<HoverEntity<Guid>> dataToDelete)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool DeleteLimitation(Limitation oLimitation)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool DeleteLimitationValue(LimitationValue oLimitationValue)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool DeleteLimitationValues(LimitationValueList oLimitationValues)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool DeleteLooks(int looksID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteMarketingText(IEnumerable<ProductTreeMarketingText> dataToDelete)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteMullOptionsForMullValue(Guid mullValueID, List<int> mullOptionIDs)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteMullValuesForMullOption(int mullOptionID, List<Guid> mullValueIDs)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool DeleteNFRCGroup(NFRCGroup2 NFRCGroup)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteOrUndeleteNFRCRecords(DataTable dt, bool UseDynamicNFRCRatingsTable, bool ShowingDeletedRows, bool DoDelete, HashSet<string> ProductLinesModified)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeletePriceBook(int id)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteProductFilter(int productFilterID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteProductList(int productListId)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteProductListKeyword(int id)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteProductListTiles(List<int> tilesToDelete)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool DeleteStepSet(int id)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteTouchQuoteProducts(List<int> products)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteWindow(int windowID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteWindowSet(int windowSetID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteWindowStandards(int windowID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void DeleteWindowsetStandards(int WindowSetID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool DoesWindowsetExist(int WSID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void EditGrilleQuestion(GrilleQuestionClass grilleQuestion)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void EditGrilleQuestionGroup(GrilleQuestionGroup grilleQuestionGroup)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<string> GetAllCPDValues(bool ManufacturerIdentifier)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<RoomAnswer> GetAllCategories()
+        {
+            throw new NotImplementedException();
+        }
+
+        public SqlDataAdapter GetAllCustomInclusions()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<DoorModel> GetAllDoorModels()
+        {
+            throw new NotImplementedException();
+        }
+
+        public GenericIDToIDList GetAllGrilleAppToWindows()
+        {
+            throw new NotImplementedException();
+        }
+
+        public GrilleAppList GetAllGrilleApps()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<GrilleAppRecord> GetAllGrilleAppsRecords()
+        {
+            throw new NotImplementedException();
+        }
+
+        public GenericIDToIDList GetAllGrillePatternToWindows()
+        {
+            throw new NotImplementedException();
+        }
+
+        public GrillePatternStructList GetAllGrillePatterns()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<GrillePatternRecord> GetAllGrillePatternsRecords()
+        {
+            throw new NotImplementedException();
+        }
+
+        public SqlDataAdapter GetAllInclusions()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<Looks> GetAllLooks()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<NFRCGroup2> GetAllNFRCGroups()
+        {
+            throw new NotImplementedException();
+        }
+
+        public WindowList GetAllNonTemplateWindows()
+        {
+            throw new NotImplementedException();
+        }
+
+        public AnswerList GetAllNumberWideAnswers()
+        {
+            throw new NotImplementedException();
+        }
+
+        public PresetDiscountList GetAllPresetDiscounts()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<ProductListQuestion> GetAllProductListQuestionAndAnswers()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<ProductListTile> GetAllProductListTiles()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<ProductList> GetAllProductLists()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<string> GetAllSecuritySettings()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<TouchQuoteProduct> GetAllTouchQuoteProducts()
+        {
+            throw new NotImplementedException();
+        }
+
+        public ProductTreeNodeList GetAllTreeNodes()
+        {
+            throw new NotImplementedException();
+        }
+
+        public WindowSetList GetAllWindowSets(bool IgnoreInactiveTemplates)
+        {
+            throw new NotImplementedException();
+        }
+
+        public WindowList GetAllWindows(bool IgnoreInactiveTemplates)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<AvailableStepQuestion> GetAvailableStepQuestions()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<AvailableStepSetInformation> GetAvailableStepSets()
+        {
+            throw new NotImplementedException();
+        }
+
+        public int GetBaseLooksCount()
+        {
+            throw new NotImplementedException();
+        }
+
+        public ObservableCollection<ClientDiscountEffectiveDate> GetClientDiscountEffecitveDates(Guid clientID, Guid discountID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public ClientDiscountDetailList GetClientDiscounts(Guid clientID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<ClientInfo> GetClients()
+        {
+            throw new NotImplementedException();
+        }
+
+        public DataColumnCollection GetColumnsOfTable(string paradigmPlusConnectionString, string tableName)
+        {
+            throw new NotImplementedException();
+        }
+
+        public ConfiguratorStruct GetConfiguratorCurrentVersion()
+        {
+            throw new NotImplementedException();
+        }
+
+        public int GetCountOfQuestionAnswerPairs(QuestionLevel Level)
+        {
+            throw new NotImplementedException();
+        }
+
+        public Task<Dictionary<string, DataTable>> GetDataFromNomenclatureTablesAsync(string paradigmPlusConnectionString, IEnumerable<string> tableNames, IProgress<string>? progressReporter = null)
+        {
+            throw new NotImplementedException();
+        }
+
+        public DiscountEffectiveDateList GetDiscountEffectiveDates(Guid discountID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public DoorModel GetDoorModelDetails(int doorModelID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public GenericQuestionToGenericAnswerList GetEntryDoorQuestions(List<Guid> Questions)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<Question> GetExtensibleMullQuestions()
+        {
+            throw new NotImplementedException();
+        }
+
+        public clsQuickCode GetFullConfiguredQuickCode(Guid ID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public ProductListTile GetFullProductListTile(int tileID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public FullWindowSet GetFullWindowSet(int WindowSetID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<FullWindowSet> GetFullWindowSets(bool includeTemplates)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<Question> GetGrilleAppQuestions(bool multiChoiceOnly)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<Question> GetGrillePatternQuestions(bool multiChoiceOnly)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<GrilleQuestionClass> GetGrilleQuestion()
+        {
+            throw new NotImplementedException();
+        }
+
+        public GrilleQuestionGroup GetGrilleQuestionGroup()
+        {
+            throw new NotImplementedException();
+        }
+
+        public int GetGrilleQuestionGroupOrder()
+        {
+            throw new NotImplementedException();
+        }
+
+        public IEnumerable<HoverEntity<int>> GetHoverDataForIntTables(BaseHover hover)
+        {
+            throw new NotImplementedException();
+        }
+
+        public IEnumerable<HoverEntity<Guid>> GetHoverDataForUniqueKeyTables(BaseHover hover)
+        {
+            throw new NotImplementedException();
+        }
+
+        public ItemGroupExtractList GetItemGroupsFromTrackPoint()
+        {
+            throw new NotImplementedException();
+        }
+
+        public ItemGroupExtractList GetItemGroupsFromTrackPoint(bool LoadItemMasterExtracts)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<Question> GetLayoutQuestions(bool multiChoiceOnly)
+        {
+            throw new NotImplementedException();
+        }
+
+        public Limitation GetLimitation(string BackendName, LimitationTypes Type, LimitationUserTypes UserType, bool PopulateValues)
+        {
+            throw new NotImplementedException();
+        }
+
+        public Looks GetLooksByLooksID(int lookID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public int GetLooksCountByBackendName(string backendName)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<LooksToBaseLooks> GetLooksToBaseLooksByBaseLookID(int baseLookID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<LooksToBaseLooks> GetLooksToBaseLooksByLookID(int lookID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<LooksToRatios> GetLooksToRatiosByLookID(int lookID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<LooksToRatios> GetLooksToRatiosByRatioID(int ratioID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public IEnumerable<ProductTreeMarketingText> GetMarketingText()
+        {
+            throw new NotImplementedException();
+        }
+
+        public int GetMaxLayoutAnswersOrderUseOrder()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<int> GetMullOptionsToMullValues(Guid mullValueID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<MullValues> GetMullValuesByMullOption(int mullOptionID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<MullValues> GetMullValuesByOrientation(MullOrientations mullOrientation)
+        {
+            throw new NotImplementedException();
+        }
+
+        public NFRCConfiguration GetNFRCConfiguration()
+        {
+            throw new NotImplementedException();
+        }
+
+        public DataTable GetNFRCRatingsForProductLine(string ProductLine, bool UseDynamicNFRCRatingsTable, bool IncludeDeletedRows)
+        {
+            throw new NotImplementedException();
+        }
+
+        public DataTable GetNFRCValues(int NFRCGroupID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public string GetNotesForAttributeGroup(PricingType tableType, int groupID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public PresetDiscountEffectiveDateList GetPresetDiscountEffectiveDates(Guid presetDiscountID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public PresetDiscountList GetPresetDiscounts()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<ProductFilter> GetProductFilters()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<Tuple<int, string>> GetProductListKeywords()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<int> GetProductListProductFilterAssignments(int productListId)
+        {
+            throw new NotImplementedException();
+        }
+
+        public Dictionary<ProductListQuestionAnswerKey, List<int>> GetProductListQAToTileMapping()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<ProductListTile> GetProductListTileOrder(int productListId)
+        {
+            throw new NotImplementedException();
+        }
+
+        public string GetQuestionGroupNameForWindowQuestion(Guid questionID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public clsQuickCode GetQuickCode(Guid ID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public QuickCodeInTreeList GetQuickCodesForTree()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<RuleLookupColumn> GetRangeAndDimRuleLookupsByUseType(RuleLookupUseTypes useType, int priceBookId)
+        {
+            throw new NotImplementedException();
+        }
+
+        public int GetRatioCount()
+        {
+            throw new NotImplementedException();
+        }
+
+        public int GetRatioCount(RatioConfiguration ratioConfiguration, string backendName)
+        {
+            throw new NotImplementedException();
+        }
+
+        public DataTable GetRuleLookupMullOptionColumn()
+        {
+            throw new NotImplementedException();
+        }
+
+        public ProductTreeNode GetSingleTreeNode(int TreeID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public WindowSetInTree GetSingleWindowSetForTree(int WSID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<Ratios> GetSpecifyRatios(RatioConfiguration ratioConfiguration, List<int> ratioTypeIDList)
+        {
+            throw new NotImplementedException();
+        }
+
+        public CustomLocation GetStackingForWindowsetCombination(int WSID1, int WSID2)
+        {
+            throw new NotImplementedException();
+        }
+
+        public SqlDataAdapter GetStackingRelationshipsForType(TemplateTypes Type)
+        {
+            throw new NotImplementedException();
+        }
+
+        public TouchQuoteProduct GetTouchQuoteProduct(int id)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<Question> GetWindowDimensions()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<QuestionGroup> GetWindowQuestionGroups()
+        {
+            throw new NotImplementedException();
+        }
+
+        public Dictionary<Guid, List<Question>> GetWindowQuestionsByGroupId(bool multiChoiceOnly)
+        {
+            throw new NotImplementedException();
+        }
+
+        public byte[] GetWindowSetIcon(int WindowSetID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public WindowSetInTreeList GetWindowSetsForProductFiltering()
+        {
+            throw new NotImplementedException();
+        }
+
+        public WindowSetInTreeList GetWindowSetsForTree()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<Question> GetWindowgroupDimensions()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<Question> GetWindowsetDimensions()
+        {
+            throw new NotImplementedException();
+        }
+
+        public WindowSetList GetWindowsetsInTreeOrder()
+        {
+            throw new NotImplementedException();
+        }
+
+        public WindowSetList GetWindowsetsInTreeOrderIncludeOrphanedAndRootLevelWS()
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<QuestionGroup> GetWrappingQuestionGroups()
+        {
+            throw new NotImplementedException();
+        }
+
+        public Dictionary<Guid, List<Question>> GetWrappingQuestionsByGroupId(bool multiChoiceOnly)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool HaveWindowSetStandards(int WindowSetID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void ImportItemGroupExtracts(ItemGroupExtractList oList, IStatusMessage oStatus)
+        {
+            throw new NotImplementedException();
+        }
+
+        public Task<ImportNomenclatureDataIntoDbOperationResult> ImportNomenclatureDataIntoDbAsync( string paradigmPlusConnectionString, IEnumerable<ProcessCSVFileOperationResult> inputs, IProgress<string>? progressReporter = null)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool IsDuplicateTouchquoteProduct(int id, string backendName)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool IsUniqueDoorModelName(string backendName, int id)
+        {
+            throw new NotImplementedException();
+        }
+
+        public FullQuestionGroupList LoadAllQuestionGroups(QuestionLevel Level, bool LoadAssignments)
+        {
+            throw new NotImplementedException();
+        }
+
+        public FullQuestionList LoadAllQuestions(QuestionLevel Level, bool LoadAssignments)
+        {
+            throw new NotImplementedException();
+        }
+
+        public List<StandardSizeRecommendationAwardDefinition> LoadStandardSizeRecommendationAwards()
+        {
+            throw new NotImplementedException();
+        }
+
+        public AvailableStepSetInformation LoadStepSet(int id)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool NFRCGroupExists()
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool ProductListBackendNameIsUnique(int productListID, string backendName)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool ProductListTileBackendNameIsUnique(int productListTileID, string backendName)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void RemoveGroupsNotExistingInTrackPoint(ItemGroupExtractList TrackPointGroups)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool RemoveLock(Lock lockToRelease)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool RemoveSoftLock()
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool SaveClientDiscount(ClientDiscountDetail newDiscountData, ClientDiscountDetail orignalDiscountData)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveDiscountEffectiveDates(Guid discountID, DiscountEffectiveDateList oDiscountEffectiveDates)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveFullWindowSet(FullWindowSet WSet)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool SaveFullWindowSetList(List<FullWindowSet> WSetList)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveHoverDataForIntTables(BaseHover questionLevelHoverInformation, IEnumerable<HoverEntity<int>> dataToSave)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveHoverDataForUniqueKeyTables(BaseHover questionLevelHoverInformation,IEnumerable<HoverEntity<Guid>> dataToSave)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveLimitation(Limitation oLimitation)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveLimitationList(LimitationList oLimitationList)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveLimitationValue(LimitationValue oLimitationValue)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveLimitationValueList(LimitationValueList oLimitationValueList)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool SaveLooks(Looks looks, List<Ratios> ratioList, List<LooksToBaseLooks> baseLookList, LayoutAnswers layoutAnswers)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveMarketingText(IEnumerable<ProductTreeMarketingText> dataToSave)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveMullOptionsForMullValue(Guid mullValueID, List<int> mullOptionIDs)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveMullValuesForMullOption(int mullOptionID, List<Guid> mullValueIDs)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveNFRCConfiguration(string NewConfigurationData)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool SaveNFRCGroup(NFRCGroup2 NFRCGroup)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool SaveNFRCValues(DataTable NFRCValues)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveNotesForAttributeGroup(PricingType tableType, int groupID, string updatedTableNotes)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveNotesForLookupTable(RuleLookupUseTypes useType, int lookupId, string notes)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SavePresetDiscountEffectiveDates(Guid presetDiscountID, PresetDiscountEffectiveDateList oPresetDiscountEffectiveDates)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveProductFilter(ProductFilter record)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveProductList(ProductList productList)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveProductListProductFilterAssignments(int productListId, List<int> assignedProductFilterIds)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveProductListQAToTileMapping(Guid questionID, Guid answerID, List<int> tileIDs)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveProductListTileOrder(int productListId, Dictionary<int, int?> tileIdAndDisplayOrderPairs)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveProductListTiles(List<ProductListTile> tilesToSave)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveQuickCodeRecordForTree(QuickCodeInTreeList QCInTreeList)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveSingleTreeNode(ProductTreeNode Node)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool SaveStandardSizeRecommendationAward(StandardSizeRecommendationAwardDefinition award)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveStepSet(AvailableStepSetInformation stepSet)
+        {
+            throw new NotImplementedException();
+        }
+
+        public int SaveStepSet(string displayName, int? id)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveTouchQuoteProducts(List<TouchQuoteProduct> products)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveTree(ProductTreeNodeList FlatList, WindowSetInTreeList WSets, QuickCodeInTreeList QCodes)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void SaveWindowSetProductFilterAssignments(WindowSetInTreeList windowSets)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void UpdateLayoutAnwerOrder(int selectLooks, int upOrDownLookID)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool UpdateLooks(Looks looks, List<Ratios> ratioList, List<LooksToBaseLooks> baseLookList, LayoutAnswers layoutAnswers)
+        {
+            throw new NotImplementedException();
+        }
+
+        public void UpdateWindowSetIcon(int WindowSetID, byte[] IconBytes)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool UseDynamicNFRCRatings(out bool StandardPKVersionSupportsDynamicNFRCRatings)
+        {
+            throw new NotImplementedException();
+        }
+
+        public bool UseDynamicNFRCRatings(out bool StandardPKVersionSupportsDynamicNFRCRatings, out bool StandardPKVersionSupportsOriginalNFRCRatings, out bool HasNFRCData)
+        {
+            throw new NotImplementedException();
+        }
+    }
+}
