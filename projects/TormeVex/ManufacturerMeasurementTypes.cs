@@ -9,5 +9,6 @@ namespace TormeVex
         ImperialVeronaType = 3,
         United_States_Inches,
         English,
+        InchModeStandard,
     }
 }

@@ -94,6 +94,10 @@ namespace WeltaRia
         DaylightOpening,
         RadiusBoxWidth,
         FrameWidth,
-        RoughOpening
+        RoughOpening,
+        MultiUnitMeasurement,
+        SZ_CallHeight,
+        SZ_CallWidth,
+        SingleUnitMeasurement,
     }
 }

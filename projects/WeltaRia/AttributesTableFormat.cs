@@ -8,6 +8,12 @@ namespace WeltaRia
         Version1,
         Version2,
         OldFormat,
-        NewFormat
+        NewFormat,
+        Dimensional,
+        FixedColumnName,
+        NDimensional,
+        NTable,
+        Standard,
+        TraditionalTable,
     }
 }

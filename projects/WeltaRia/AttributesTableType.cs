@@ -6,6 +6,8 @@ namespace WeltaRia
         AttrPricing,
         Configurator,
         Attributes,
-        FailOverToOldFormat
+        FailOverToOldFormat,
+        PricingAttributes,
+        StandardAttributes,
     }
 }

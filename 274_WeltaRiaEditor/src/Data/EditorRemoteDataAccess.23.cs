@@ -126,13 +126,13 @@ namespace WeltaRiaEditor.Data
                 // Only positive series IDs are stored. A value of 0 or less becomes NULL.
                 values.Add(ConditionToSave.SeriesID > 0 ? ConditionToSave.SeriesID.ToString() : "NULL");
                 columns.Add("ProductTypeID");
-                values.Add((int)ConditionToSave.ProductType >= 0 && ConditionToSave.ProductType != ProductTypes.NoValue ? Convert.ToInt32(ConditionToSave.ProductType).ToString() : "NULL");
+                values.Add((int)ConditionToSave.ProductType >= 0 && ConditionToSave.ProductType != ProductTypes.NotSpecified ? Convert.ToInt32(ConditionToSave.ProductType).ToString() : "NULL");
                 columns.Add("ShapeID");
-                values.Add((int)ConditionToSave.Shape >= 0 && ConditionToSave.Shape != WindowTypes.NoValue ? Convert.ToInt32(ConditionToSave.Shape).ToString() : "NULL");
+                values.Add((int)ConditionToSave.Shape >= 0 && ConditionToSave.Shape != WindowTypes.NotSet ? Convert.ToInt32(ConditionToSave.Shape).ToString() : "NULL");
                 columns.Add("ShapeGroup");
-                values.Add((int)ConditionToSave.ShapeGroup >= 0 && ConditionToSave.ShapeGroup != ShapeGroups.NoValue ? Convert.ToInt32(ConditionToSave.ShapeGroup).ToString() : "NULL");
+                values.Add((int)ConditionToSave.ShapeGroup >= 0 && ConditionToSave.ShapeGroup != ShapeGroups.NotSpecified ? Convert.ToInt32(ConditionToSave.ShapeGroup).ToString() : "NULL");
                 columns.Add("BaseProductTypeID");
-                values.Add((int)ConditionToSave.BaseProductType >= 0 && ConditionToSave.BaseProductType != ProductTypes.NoValue ? Convert.ToInt32(ConditionToSave.BaseProductType).ToString() : "NULL");
+                values.Add((int)ConditionToSave.BaseProductType >= 0 && ConditionToSave.BaseProductType != ProductTypes.NotSpecified ? Convert.ToInt32(ConditionToSave.BaseProductType).ToString() : "NULL");
                 columns.Add("ProductConfigurationID");
                 // Unlike the neighbouring enums, there is no NoValue check here. Any non-negative
                 // configuration is written.
@@ -140,9 +140,9 @@ namespace WeltaRiaEditor.Data
                 columns.Add("SourceQuestionID");
                 values.Add(!string.IsNullOrEmpty(NewSource) ? NewSource : "NULL");
                 columns.Add("BoolConditionType");
-                values.Add((int)ConditionToSave.Action >= 0 && ConditionToSave.Action != SRActions.NoValue ? Convert.ToInt32(ConditionToSave.Action).ToString() : "NULL");
+                values.Add((int)ConditionToSave.Action >= 0 && ConditionToSave.Action != SRActions.None ? Convert.ToInt32(ConditionToSave.Action).ToString() : "NULL");
                 columns.Add("WindowLocation");
-                values.Add((int)ConditionToSave.WindowLocation >= 0 && ConditionToSave.WindowLocation != StandardWindowLocations.NoValue ? Convert.ToInt32(ConditionToSave.WindowLocation).ToString() : "NULL");
+                values.Add((int)ConditionToSave.WindowLocation >= 0 && ConditionToSave.WindowLocation != StandardWindowLocations.NotSpecified ? Convert.ToInt32(ConditionToSave.WindowLocation).ToString() : "NULL");
                 columns.Add("CustomSizing");
                 values.Add((int)ConditionToSave.CustomSizing >= 0 && ConditionToSave.CustomSizing != CustomSizings.NoValue ? Convert.ToInt32(ConditionToSave.CustomSizing).ToString() : "NULL");
                 columns.Add("CustomConditionFunctionID");
@@ -189,7 +189,7 @@ namespace WeltaRiaEditor.Data
                 columns.Add("MullType");
                 values.Add(ConditionToSave.MullType.HasValue ? Convert.ToInt32(ConditionToSave.MullType.Value).ToString() : "NULL");
                 columns.Add("ConditionSearchType");
-                values.Add(ConditionToSave.RuleConditionSearchType != RuleConditionSearchType.NoValue ? Convert.ToInt32(ConditionToSave.RuleConditionSearchType).ToString() : "NULL");
+                values.Add(ConditionToSave.RuleConditionSearchType != RuleConditionSearchType.None ? Convert.ToInt32(ConditionToSave.RuleConditionSearchType).ToString() : "NULL");
                 columns.Add("ConditionSearchString");
                 values.Add(!string.IsNullOrEmpty(ConditionToSave.RuleConditionSearchString) ? AddTextParameter(cmd, SqlDbType.NVarChar, ConditionToSave.RuleConditionSearchString) : "NULL");
                 columns.Add("ProductGroupID");
@@ -447,7 +447,7 @@ namespace WeltaRiaEditor.Data
                         cmd.Parameters.AddWithValue("desc", RuleToSave.Description);
                     }
 
-                    if (RuleToSave.PriceModType == PriceModTypes.NoValue)
+                    if (RuleToSave.PriceModType == PriceModTypes.NotSet)
                     {
                         cmd.Parameters.AddWithValue("@PriceModType", System.DBNull.Value);
                     }
@@ -497,7 +497,7 @@ namespace WeltaRiaEditor.Data
                         cmd.Parameters.AddWithValue("desc", RuleToSave.Description);
                     }
 
-                    if (RuleToSave.PriceModType == PriceModTypes.NoValue)
+                    if (RuleToSave.PriceModType == PriceModTypes.NotSet)
                     {
                         cmd.Parameters.AddWithValue("@PriceModType", System.DBNull.Value);
                     }
@@ -588,7 +588,7 @@ namespace WeltaRiaEditor.Data
                     cmd.Parameters.AddWithValue("tqid", System.DBNull.Value);
                 }
 
-                if (RuleToSave.ActionInformation.TargetProductType != ProductTypes.NoValue)
+                if (RuleToSave.ActionInformation.TargetProductType != ProductTypes.NotSpecified)
                 {
                     cmd.Parameters.AddWithValue("tptid", RuleToSave.ActionInformation.TargetProductType);
                 }
@@ -597,7 +597,7 @@ namespace WeltaRiaEditor.Data
                     cmd.Parameters.AddWithValue("tptid", System.DBNull.Value);
                 }
 
-                if (RuleToSave.ActionInformation.TargetShape != WindowTypes.NoValue)
+                if (RuleToSave.ActionInformation.TargetShape != WindowTypes.NotSet)
                 {
                     cmd.Parameters.AddWithValue("tsid", RuleToSave.ActionInformation.TargetShape);
                 }
@@ -635,7 +635,7 @@ namespace WeltaRiaEditor.Data
                     cmd.Parameters.AddWithValue("tseriesid", System.DBNull.Value);
                 }
 
-                if (RuleToSave.ActionInformation.TargetBaseProductType != ProductTypes.NoValue)
+                if (RuleToSave.ActionInformation.TargetBaseProductType != ProductTypes.NotSpecified)
                 {
                     cmd.Parameters.AddWithValue("tbaseproductid", RuleToSave.ActionInformation.TargetBaseProductType);
                 }

@@ -31,12 +31,12 @@ namespace WeltaRiaEditor.Data
                 SimpleRuleQuestionTypes ruleQuestionType = SourceRuleQuestion.Type;
                 // Only these condition types are stored in SimpleRuleQuestions; any other type
                 // returns false with NewID left empty and nothing written.
-                if (ruleQuestionType != SimpleRuleQuestionTypes.MainQuestions && ruleQuestionType != SimpleRuleQuestionTypes.WrappingQuestions && ruleQuestionType != SimpleRuleQuestionTypes.GrilleApplicationQuestions
-                    && ruleQuestionType != SimpleRuleQuestionTypes.GrilleApplications && ruleQuestionType != SimpleRuleQuestionTypes.GrillePatterns
-                    && ruleQuestionType != SimpleRuleQuestionTypes.GrillePatternQuestions && ruleQuestionType != SimpleRuleQuestionTypes.DimensionQuestions && ruleQuestionType != SimpleRuleQuestionTypes.ExtensibleMullQuestions
+                if (ruleQuestionType != SimpleRuleQuestionTypes.WindowQuestion && ruleQuestionType != SimpleRuleQuestionTypes.WrappingQuestion && ruleQuestionType != SimpleRuleQuestionTypes.GrilleAppQuestion
+                    && ruleQuestionType != SimpleRuleQuestionTypes.GrilleApp && ruleQuestionType != SimpleRuleQuestionTypes.GrillePattern
+                    && ruleQuestionType != SimpleRuleQuestionTypes.GrillePatternQuestion && ruleQuestionType != SimpleRuleQuestionTypes.WindowDimension && ruleQuestionType != SimpleRuleQuestionTypes.ExtensibleMullQuestion
                     && ruleQuestionType != SimpleRuleQuestionTypes.SpecialQuestions
-                    && ruleQuestionType != SimpleRuleQuestionTypes.WindowSetDimensionQuestions && ruleQuestionType != SimpleRuleQuestionTypes.WindowGroupDimensionQuestions 
-                    && ruleQuestionType != SimpleRuleQuestionTypes.LayoutQuestions
+                    && ruleQuestionType != SimpleRuleQuestionTypes.WindowSetDimension && ruleQuestionType != SimpleRuleQuestionTypes.WindowGroupDimension 
+                    && ruleQuestionType != SimpleRuleQuestionTypes.LayoutQuestion
                     && ruleQuestionType != SimpleRuleQuestionTypes.KnowledgeTreeQuestions)
                     return false;
 
@@ -46,8 +46,8 @@ namespace WeltaRiaEditor.Data
                 valueBuilder.Append("(");
 
                 bool added = false;
-                bool isQuestionOrWrappingQuestion = (ruleQuestionType == SimpleRuleQuestionTypes.MainQuestions ||
-                                                    ruleQuestionType == SimpleRuleQuestionTypes.WrappingQuestions);
+                bool isQuestionOrWrappingQuestion = (ruleQuestionType == SimpleRuleQuestionTypes.WindowQuestion ||
+                                                    ruleQuestionType == SimpleRuleQuestionTypes.WrappingQuestion);
                 bool isGroup = false;
                 if (isQuestionOrWrappingQuestion)
                 {
@@ -60,12 +60,12 @@ namespace WeltaRiaEditor.Data
                     if (isGroup && SourceRuleQuestion.GroupID == Guid.Empty)
                         return false;
 
-                    if (ruleQuestionType == SimpleRuleQuestionTypes.MainQuestions)
+                    if (ruleQuestionType == SimpleRuleQuestionTypes.WindowQuestion)
                     {
                         questionFieldName = "QuestionGroupID";
                         tableName = isGroup ? "QuestionGroups" : "Questions";
                     }
-                    else if (ruleQuestionType == SimpleRuleQuestionTypes.WrappingQuestions)
+                    else if (ruleQuestionType == SimpleRuleQuestionTypes.WrappingQuestion)
                     {
                         questionFieldName = "WrappingQuestionGroupID";
                         tableName = isGroup ? "WrappingQuestionGroups" : "WrappingQuestions";
@@ -101,7 +101,7 @@ namespace WeltaRiaEditor.Data
                     // they are stored in integer ID columns. For other types the parse result is
                     // not used.
                     bool validParse = int.TryParse(SourceRuleQuestion.AnswerValue, out temp);
-                    if (ruleQuestionType == SimpleRuleQuestionTypes.GrilleApplications)
+                    if (ruleQuestionType == SimpleRuleQuestionTypes.GrilleApp)
                     {
                         if (!validParse)
                             return false;
@@ -109,7 +109,7 @@ namespace WeltaRiaEditor.Data
                         dataFieldName = "GrilleAppID";
                         dataValue = SourceRuleQuestion.AnswerValue;
                     }
-                    else if (ruleQuestionType == SimpleRuleQuestionTypes.GrillePatterns)
+                    else if (ruleQuestionType == SimpleRuleQuestionTypes.GrillePattern)
                     {
                         if (!validParse)
                             return false;
@@ -119,7 +119,7 @@ namespace WeltaRiaEditor.Data
                     }
                     else if ((SourceRuleQuestion.QuestionConditionType == QuestionConditionTypes.IsOptionCollection ||
                             SourceRuleQuestion.QuestionConditionType == QuestionConditionTypes.ValueNotInOptionCollection) &&
-                            !(ruleQuestionType == SimpleRuleQuestionTypes.DimensionQuestions && SourceRuleQuestion.QuestionConditionType == QuestionConditionTypes.IsOptionCollection))
+                            !(ruleQuestionType == SimpleRuleQuestionTypes.WindowDimension && SourceRuleQuestion.QuestionConditionType == QuestionConditionTypes.IsOptionCollection))
                     {
                         dataFieldName = "AnswerValue";
                         dataValue = SourceRuleQuestion.AnswerValue;
@@ -167,49 +167,49 @@ namespace WeltaRiaEditor.Data
                                 id_value = SourceRuleQuestion.AnswerName;
                                 break;
                             }
-                        case SimpleRuleQuestionTypes.MainQuestions:
+                        case SimpleRuleQuestionTypes.WindowQuestion:
                             {
                                 id_fieldname = "QuestionID";
                                 id_value = SourceRuleQuestion.QuestionID.ToString();
                                 break;
                             }
-                        case SimpleRuleQuestionTypes.WrappingQuestions:
+                        case SimpleRuleQuestionTypes.WrappingQuestion:
                             {
                                 id_fieldname = "WrappingQuestionID";
                                 id_value = SourceRuleQuestion.QuestionID.ToString();
                                 break;
                             }
-                        case SimpleRuleQuestionTypes.GrilleApplicationQuestions:
+                        case SimpleRuleQuestionTypes.GrilleAppQuestion:
                             {
                                 id_fieldname = "GrilleAppQuestionID";
                                 id_value = SourceRuleQuestion.QuestionID.ToString();
                                 break;
                             }
-                        case SimpleRuleQuestionTypes.GrillePatternQuestions:
+                        case SimpleRuleQuestionTypes.GrillePatternQuestion:
                             {
                                 id_fieldname = "GrillePatternQuestionID";
                                 id_value = SourceRuleQuestion.QuestionID.ToString();
                                 break;
                             }
-                        case SimpleRuleQuestionTypes.DimensionQuestions:
+                        case SimpleRuleQuestionTypes.WindowDimension:
                             {
                                 id_fieldname = "DimensionID";
                                 id_value = SourceRuleQuestion.DimensionID.ToString();
                                 break;
                             }
-                        case SimpleRuleQuestionTypes.WindowSetDimensionQuestions:
+                        case SimpleRuleQuestionTypes.WindowSetDimension:
                             {
                                 id_fieldname = "WindowSetDimensionID";
                                 id_value = SourceRuleQuestion.DimensionID.ToString();
                                 break;
                             }
-                        case SimpleRuleQuestionTypes.WindowGroupDimensionQuestions:
+                        case SimpleRuleQuestionTypes.WindowGroupDimension:
                             {
                                 id_fieldname = "WindowGroupDimensionID";
                                 id_value = SourceRuleQuestion.DimensionID.ToString();
                                 break;
                             }
-                        case SimpleRuleQuestionTypes.ExtensibleMullQuestions:
+                        case SimpleRuleQuestionTypes.ExtensibleMullQuestion:
                             {
                                 id_fieldname = "ExtensibleMullQuestionID";
                                 id_value = SourceRuleQuestion.ExtensibleMullQuestionID.ToString();
@@ -225,7 +225,7 @@ namespace WeltaRiaEditor.Data
                                 isNumericType = true;
                                 break;
                             }
-                        case SimpleRuleQuestionTypes.LayoutQuestions:
+                        case SimpleRuleQuestionTypes.LayoutQuestion:
                             {
                                 id_fieldname = "LayoutQuestionID";
                                 id_value = SourceRuleQuestion.QuestionID.ToString();
@@ -249,8 +249,8 @@ namespace WeltaRiaEditor.Data
                     }
                     // Grille applications and patterns carry no condition type or visibility flag.
                     // The flag is written as 1 or 0.
-                    if ((ruleQuestionType != SimpleRuleQuestionTypes.GrilleApplications) &&
-                        (ruleQuestionType != SimpleRuleQuestionTypes.GrillePatterns))
+                    if ((ruleQuestionType != SimpleRuleQuestionTypes.GrilleApp) &&
+                        (ruleQuestionType != SimpleRuleQuestionTypes.GrillePattern))
                     {
                         queryBuilder.Append(",QuestionConditionType");
                         valueBuilder.Append(",");

@@ -215,7 +215,7 @@ namespace WeltaRiaEditor.Data
                   command.Parameters.AddWithValue("@PriceBookID", priceBookId);
                }
             }
-            else if (useType == RuleLookupUseTypes.BillOfMaterial)
+            else if (useType == RuleLookupUseTypes.BillOfMaterials)
             {
                command.CommandText = "SELECT blt_ID as ID, blt_Name as Name, blt_GroupID AS GroupID, " + ((int)useType).ToString() + " AS UseType, blt_Type AS LookupType, NULL AS StandardCalculation, NULL AS LookupMethod, NULL AS CustomCalculationID, NULL AS CalcDimensionID, blt_WindowDimensionID AS DimensionID,  NULL AS CompareDimensionID, NULL AS PriceModID, NULL AS PriceBookID, ValidateFullPartNumber FROM BOM_LookupTables ";
                if (lookupTableId != 0)
@@ -253,7 +253,7 @@ namespace WeltaRiaEditor.Data
 
                   // Bill of material tables store a BOM-specific type code, so it is read into
                   // BOMLookupType instead of LookupType.
-                  if (useType == RuleLookupUseTypes.BillOfMaterial)
+                  if (useType == RuleLookupUseTypes.BillOfMaterials)
                   {
                      lookupTable.BOMLookupType = (BOMRuleLookupTypes)Convert.ToInt32(reader["LookupType"]);
                   }
@@ -391,7 +391,7 @@ namespace WeltaRiaEditor.Data
                   command.Parameters.AddWithValue("@PriceBookID", priceBookId);
                }
             }
-            else if (useType == RuleLookupUseTypes.BillOfMaterial)
+            else if (useType == RuleLookupUseTypes.BillOfMaterials)
             {
                command.CommandText = "SELECT rlc.blc_ID AS ID, rlc.blc_SimpleRuleQuestionID AS SimpleRuleQuestionID, rlc.blc_ColumnType AS ColumnType, rlc.blc_Order AS ColumnOrder, " +
                              " rlc.blc_TemplateType AS TemplateType, rlc.blc_LookupTableID AS LookupTableID, " +
@@ -445,7 +445,7 @@ namespace WeltaRiaEditor.Data
                      {
                         lookupTableColumn.ColumnType = RuleLookupColumn.ConvertFromPricingType((PricingLookupQuestionTypes)Convert.ToInt32(dbVal));
                      }
-                     else if (useType == RuleLookupUseTypes.BillOfMaterial)
+                     else if (useType == RuleLookupUseTypes.BillOfMaterials)
                      {
                         lookupTableColumn.ColumnType = RuleLookupColumn.ConvertFromBOMType((BOMLookupColumnTypes)Convert.ToInt32(dbVal));
                      }
@@ -559,7 +559,7 @@ namespace WeltaRiaEditor.Data
                   command.Parameters.AddWithValue("@PriceBookID", priceBookId);
                }
             }
-            else if (useType == RuleLookupUseTypes.BillOfMaterial)
+            else if (useType == RuleLookupUseTypes.BillOfMaterials)
             {
                return customCalculationIdToCustomCalculation;
             }

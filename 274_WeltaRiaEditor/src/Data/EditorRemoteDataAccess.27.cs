@@ -524,7 +524,7 @@ namespace WeltaRiaEditor.Data
             obj = r["EMQID"];
             if (obj != DBNull.Value)
             {
-                returnValue.Type = SimpleRuleQuestionTypes.ExtensibleMullQuestions;
+                returnValue.Type = SimpleRuleQuestionTypes.ExtensibleMullQuestion;
                 // Extensible mull question IDs are integers, unlike the Guid keys used for the
                 // other question kinds.
                 returnValue.ExtensibleMullQuestionID = Convert.ToInt32(obj);
@@ -543,7 +543,7 @@ namespace WeltaRiaEditor.Data
             obj = r["OriginalEMQID"];
             if (obj != DBNull.Value)
             {
-                returnValue.Type = SimpleRuleQuestionTypes.ExtensibleMullQuestions;
+                returnValue.Type = SimpleRuleQuestionTypes.ExtensibleMullQuestion;
                 returnValue.ExtensibleMullQuestionID = Convert.ToInt32(obj);
 
                 returnValue.OnLookupErrorOccured(String.Format(PKToolsBusinessLogic.Strings.ExtensibleMullQuestionMissingFromTheSystem, returnValue.ExtensibleMullQuestionID.ToString()));

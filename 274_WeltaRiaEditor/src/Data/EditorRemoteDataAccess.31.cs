@@ -519,7 +519,7 @@ namespace WeltaRiaEditor.Data
             {
                 // The NULL and Unanswered entries are appended after the sorted database values,
                 // so they always appear last in the list.
-                nfrcValues.Add(new NFRCConfigurationValue(NFRCColumn, SpecialNFRCConfigurationValues.NullValue));
+                nfrcValues.Add(new NFRCConfigurationValue(NFRCColumn, SpecialNFRCConfigurationValues.Null));
                 nfrcValues.Add(new NFRCConfigurationValue(NFRCColumn, SpecialNFRCConfigurationValues.Unanswered));                
             }
 

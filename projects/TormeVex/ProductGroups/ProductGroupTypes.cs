@@ -5,5 +5,6 @@ namespace TormeVex.ProductGroups
     {
         Normal = 0,
         DateRange,
+        BuiltProduct,
     }
 }
