@@ -3,10 +3,10 @@ using System;
 namespace WeltaRia.Data
 {
     /// <summary>Reads enum values stored by their number.</summary>
-    internal static class AEnumeration
+    public static class AEnumeration
     {
         /// <summary>The member of T with the number id; null when T has none.</summary>
-        internal static T? TryGetFromId<T>(int id) where T : struct
+        public static T? TryGetFromId<T>(int id) where T : struct
         {
             return Enum.IsDefined(typeof(T), id) ? (T?)(T)Enum.ToObject(typeof(T), id) : null;
         }

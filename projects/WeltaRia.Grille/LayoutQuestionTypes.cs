@@ -6,5 +6,6 @@ namespace WeltaRia
         Standard,
         Other,
         NumberWide,
+        Look,
     }
 }

@@ -517,7 +517,7 @@ namespace WeltaRiaEditor.Data
 
                             if (!sqlReader.IsDBNull(ordinal)) {
 
-                                sizeType = AEnumeration.TryGetFromId<EntryDoorGroupSizeType>(Convert.ToInt32(sqlReader.GetByte(ordinal)));
+                                sizeType = AEnumeration.TryGetFromId<EntryDoorGroupSizeType>(Convert.ToInt32(sqlReader.GetByte(ordinal))) ?? sizeType;
                             }
 
                             EntryDoorGroup entryDoorGroup = new EntryDoorGroup((int)sqlReader["ID"], (string)sqlReader["Name"], sizeType);
@@ -548,7 +548,7 @@ namespace WeltaRiaEditor.Data
             {
                 sqlConnection.Open();
 
-                return PKToolsDataAccess.AddEditEntryDoorGroup(sqlConnection, id, name, sizeType);
+                return PKToolsDataAccess.PKToolsDataAccess.AddEditEntryDoorGroup(sqlConnection, id, name, sizeType);
             }
         }
 
@@ -603,7 +603,7 @@ namespace WeltaRiaEditor.Data
             {
                 sqlConnection.Open();
 
-                return PKToolsDataAccess.DeleteEntryDoorGroup(sqlConnection, id);
+                return PKToolsDataAccess.PKToolsDataAccess.DeleteEntryDoorGroup(sqlConnection, id);
             }
         }
         #endregion Entry Door Groups

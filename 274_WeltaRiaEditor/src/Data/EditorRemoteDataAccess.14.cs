@@ -231,7 +231,7 @@ namespace WeltaRiaEditor.Data
             using (SqlConnection connection = new SqlConnection(this.m_sPPlusConnectionString))
             {
                 connection.Open();
-                mods = this.GetAllPriceMods(connection);
+                mods = GetAllPriceMods(connection, null);
             }
 
             if (mods.Count == 0)

@@ -378,7 +378,7 @@ select @PresetID as PresetID
                 cmd.Parameters.AddWithValue("@AnswerValue", range.AnswerFixedValue != null ? (object)range.AnswerFixedValue : DBNull.Value);
                 // The offset is stored only for the AddOffset calculation and is NULL for every
                 // other calculation.
-                cmd.Parameters.AddWithValue("@OffsetValue", range.AnswerCalculation == DoorModelAnswerCalculations.AddOffset ? (object)range.AnswerOffset : DBNull.Value);
+                cmd.Parameters.AddWithValue("@OffsetValue", range.AnswerCalculation == WeltaRia.DoorModels.DoorModelAnswerCalculations.OffsetFromSize ? (object)range.AnswerOffset : DBNull.Value);
                 cmd.CommandText = @"
 declare @MatchingIDs table (ID int not null);
 declare @AnswerID int;
@@ -411,7 +411,7 @@ else
             using (SqlConnection sqlconn = new SqlConnection(m_sPPlusConnectionString))
             {
                 sqlconn.Open();
-                headers = PKToolsDataAccess.GetCallSizeGridHeaders(sqlconn, selected);
+                headers = PKToolsDataAccess.PKToolsDataAccess.GetCallSizeGridHeaders(sqlconn, selected);
             }
             return headers;
         }
@@ -429,7 +429,7 @@ else
                 sqlconn.Open();
                 // The helper's result is returned unchanged, and false is returned only when the
                 // helper reports failure.
-                success = PKToolsDataAccess.UpdateWindowsetCallSizeGroupAnswers(sqlconn, groupID, usesCallSizeGrid);
+                success = PKToolsDataAccess.PKToolsDataAccess.UpdateWindowsetCallSizeGroupAnswers(sqlconn, groupID, usesCallSizeGrid);
             }
             return success;
         }
@@ -445,7 +445,7 @@ else
             using (SqlConnection sqlconn = new SqlConnection(m_sPPlusConnectionString))
             {
                 sqlconn.Open();
-                success = PKToolsDataAccess.UpdateWindowCallSizeGroupAnswers(sqlconn, groupID, usesCallSizeGrid);
+                success = PKToolsDataAccess.PKToolsDataAccess.UpdateWindowCallSizeGroupAnswers(sqlconn, groupID, usesCallSizeGrid);
             }
             return success;
         }

@@ -337,7 +337,7 @@ namespace WeltaRiaEditor.Data
         {
             NameIDList result = new NameIDList();
             // Each product group's Value becomes the name and its Key becomes the ID.
-            foreach (var pg in GetProductGroups())
+            foreach (var pg in GetProductGroups(null))
             {
                 result.Add(new NameID()
                 {

@@ -745,7 +745,7 @@ namespace WeltaRiaEditor.Data
                 // when they edited the rule earlier in the editor.  We just always
                 // want to replace the whole set of conditions for the rule
                 // and keep it simple in the db and here in the editor.
-                this.DeleteAllRuleConditions(conn, RuleToSave.RuleID);
+                DeleteAllRuleConditions(conn, RuleToSave.RuleID);
 
                 // The deletion above runs even when ConditionInformation is null, so saving a rule
                 // with no condition information removes all of its stored conditions.

@@ -395,11 +395,11 @@ namespace WeltaRiaEditor.Data
                 if (RuleToSave.ActionInformation is BOMRuleAction)
                 {
                     BOMRuleAction bomRuleRuleAction = RuleToSave.ActionInformation as BOMRuleAction;
-                    NewRuleListID = PKToolsDataAccess.GetRuleListID(conn, RuleToSave.RuleType, RuleToSave.PriceBookID, RuleToSave.ParametricID, bomRuleRuleAction.TargetAssemblyID, bomRuleRuleAction.TargetPartID, bomRuleRuleAction.TargetAssmInstrID, bomRuleRuleAction.TargetPartInstrID, bomRuleRuleAction.TargetRoutingCodeID, true);
+                    NewRuleListID = PKToolsDataAccess.PKToolsDataAccess.GetRuleListID(conn, RuleToSave.RuleType, RuleToSave.PriceBookID, RuleToSave.ParametricID, bomRuleRuleAction.TargetAssemblyID, bomRuleRuleAction.TargetPartID, bomRuleRuleAction.TargetAssmInstrID, bomRuleRuleAction.TargetPartInstrID, bomRuleRuleAction.TargetRoutingCodeID, true);
                 }
                 else
                 {
-                    NewRuleListID = PKToolsDataAccess.GetRuleListID(conn, RuleToSave.RuleType, RuleToSave.PriceBookID, RuleToSave.ParametricID, -1, -1, -1, -1, -1, true);
+                    NewRuleListID = PKToolsDataAccess.PKToolsDataAccess.GetRuleListID(conn, RuleToSave.RuleType, RuleToSave.PriceBookID, RuleToSave.ParametricID, -1, -1, -1, -1, -1, true);
                 }
                 //Creation of new RuleListID failed. End.
                 if (NewRuleListID > 0)

@@ -36,7 +36,7 @@ namespace WeltaRiaEditor.Data
                 sqlConn.Open();
                 // The connection is disposed as soon as the list ID is read; loading the rules
                 // opens its own connection.
-                ruleListID = PKToolsDataAccess.GetRuleListID(sqlConn, type, priceBookID, parametricID, -1, -1, -1, -1, -1, true);
+                ruleListID = PKToolsDataAccess.PKToolsDataAccess.GetRuleListID(sqlConn, type, priceBookID, parametricID, -1, -1, -1, -1, -1, true);
             }
             return GetFullRules(ruleListID, supportingRecords);
         }
@@ -217,12 +217,12 @@ namespace WeltaRiaEditor.Data
 
                     // Simple-rule conditions are loaded only after the question references have
                     // been replaced with the loaded question objects.
-                    this.LoadFromSimpleRuleConditions(sqlConn, rlp, rulesFlattened);
+                    LoadFromSimpleRuleConditions(sqlConn, rlp, rulesFlattened);
                     if (rulesFlattened.Count > 0)
                     {
                         if (LimitationRuleHelper.IsLimitationRule(rlp.RuleListType.Value))
                         {
-                            this.LoadFromRuleActionsLimitationsTranslations(sqlConn, rlp, rulesFlattened);
+                            LoadFromRuleActionsLimitationsTranslations(sqlConn, rlp, rulesFlattened);
                         }
                     }
                 }

@@ -341,7 +341,7 @@ namespace WeltaRiaEditor.Data
 
                 obj = r["DType"];
                 if (obj != DBNull.Value)
-                    returnValue.QuestionType = (B.QuestionTypes)(int)obj;
+                    returnValue.QuestionType = (QuestionTypes)(int)obj;
                 return returnValue;
             }
 
@@ -375,7 +375,7 @@ namespace WeltaRiaEditor.Data
 
                 obj = r["WSDType"];
                 if (obj != DBNull.Value)
-                    returnValue.QuestionType = (B.QuestionTypes)(int)obj;
+                    returnValue.QuestionType = (QuestionTypes)(int)obj;
 
                 return returnValue;
             }
@@ -612,7 +612,7 @@ namespace WeltaRiaEditor.Data
 
                 obj = r["QType"];
                 if (obj != DBNull.Value)
-                    record.QuestionType = (B.QuestionTypes)(int)obj;
+                    record.QuestionType = (QuestionTypes)(int)obj;
 
                 //check if answer is assigned to question.
                 if (record.AnswerName.Contains("*") == false && record.AnswerName.Contains("?") == false)
@@ -666,7 +666,7 @@ namespace WeltaRiaEditor.Data
 
                 obj = r["WQType"];
                 if (obj != DBNull.Value)
-                    record.QuestionType = (B.QuestionTypes)(int)obj;
+                    record.QuestionType = (QuestionTypes)(int)obj;
 
                 // Check if answer is assigned to question.
                 if (record.AnswerName.Contains("*") == false && record.AnswerName.Contains("?") == false)
@@ -719,7 +719,7 @@ namespace WeltaRiaEditor.Data
 
                 obj = r["GAQType"];
                 if (obj != DBNull.Value)
-                    record.QuestionType = (B.QuestionTypes)(int)obj;
+                    record.QuestionType = (QuestionTypes)(int)obj;
 
                 // Check if answer is assigned to question.
                 if (record.AnswerName.Contains("*") == false && record.AnswerName.Contains("?") == false)
@@ -775,7 +775,7 @@ namespace WeltaRiaEditor.Data
 
                 obj = r["GPQType"];
                 if (obj != DBNull.Value)
-                    record.QuestionType = (B.QuestionTypes)(int)obj;
+                    record.QuestionType = (QuestionTypes)(int)obj;
 
                 //check if answer is assigned to question.
                 if (record.AnswerName.Contains("*") == false && record.AnswerName.Contains("?") == false)
@@ -830,7 +830,7 @@ namespace WeltaRiaEditor.Data
 
                 obj = r["LQType"];
                 if (obj != DBNull.Value)
-                    record.QuestionType = (B.QuestionTypes)(int)obj;
+                    record.QuestionType = (QuestionTypes)(int)obj;
 
                 //check if answer is assigned to question.
                 if (record.AnswerName.Contains("*") == false && record.AnswerName.Contains("?") == false)

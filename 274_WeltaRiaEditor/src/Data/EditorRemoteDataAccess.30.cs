@@ -70,7 +70,7 @@ namespace WeltaRiaEditor.Data
                 // The argument order must match PKToolsDataAccess.GetRuleListID. After the two -1
                 // values come assembly, part, assembly instruction, part instruction and routing
                 // code, in that order.
-                return PKToolsDataAccess.GetRuleListID(pPlusConn, simpleRuleType,
+                return PKToolsDataAccess.PKToolsDataAccess.GetRuleListID(pPlusConn, simpleRuleType,
                     -1,
                     -1,
                     AssemblyID,
@@ -256,7 +256,7 @@ namespace WeltaRiaEditor.Data
             {
                 pPlusConn.Open();
 
-                return PKToolsDataAccess.GetRuleListID(pPlusConn, ruleType, priceBookID, currentParametricID, targetAssemblyID, targetPartID, targetAssmInstrID, targetPartInstrID, targetRoutingCodeID, generateNewRuleListOnTheFly);
+                return PKToolsDataAccess.PKToolsDataAccess.GetRuleListID(pPlusConn, ruleType, priceBookID, currentParametricID, targetAssemblyID, targetPartID, targetAssmInstrID, targetPartInstrID, targetRoutingCodeID, generateNewRuleListOnTheFly);
             }
         }
 

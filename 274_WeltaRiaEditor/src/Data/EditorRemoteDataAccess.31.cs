@@ -30,7 +30,7 @@ namespace WeltaRiaEditor.Data
                     if (nfrcColumn == NFRCFields.CPD_IA_CODE)
                     {
                         bool t;
-                        bool useDynamicRatings = PKToolsDataAccess.UseDynamicNFRCRatings(ppConnection, out t);
+                        bool useDynamicRatings = PKToolsDataAccess.PKToolsDataAccess.UseDynamicNFRCRatings(ppConnection, out t);
                         // The dynamic ratings table is filtered to rows with IGNORE = 0, while the
                         // static table has no such filter. Both branches end in a space, so the
                         // extra space before CPDNumber only doubles it and stays valid SQL.
@@ -98,7 +98,7 @@ namespace WeltaRiaEditor.Data
             using (SqlConnection ppConnection = new SqlConnection(this.m_sPPlusConnectionString))
             {
                 ppConnection.Open();
-                return PKToolsDataAccess.GetCPDManufacturerIdentifierID(ppConnection, cpdManufacturerIdentifier);
+                return PKToolsDataAccess.PKToolsDataAccess.GetCPDManufacturerIdentifierID(ppConnection, cpdManufacturerIdentifier);
             }
         }
 
@@ -107,7 +107,7 @@ namespace WeltaRiaEditor.Data
             using (SqlConnection ppConnection = new SqlConnection(this.m_sPPlusConnectionString))
             {
                 ppConnection.Open();
-                return PKToolsDataAccess.GetCPDIACodeID(ppConnection, code);
+                return PKToolsDataAccess.PKToolsDataAccess.GetCPDIACodeID(ppConnection, code);
             }
         }
 
@@ -511,7 +511,7 @@ namespace WeltaRiaEditor.Data
                 // The dynamic-ratings flag is read on the same connection after the value query,
                 // and the three out values are not used. The flag only controls the two special
                 // entries added below.
-                useDynamicNFRCRatings = PKToolsDataAccess.UseDynamicNFRCRatings(ppConnection, out b, out c, out d);
+                useDynamicNFRCRatings = PKToolsDataAccess.PKToolsDataAccess.UseDynamicNFRCRatings(ppConnection, out b, out c, out d);
             }
 
             // If this is a dynamic rating and this column allows a null value, add an Unanswered value

@@ -5,6 +5,6 @@ namespace TormeVex.PKConformanceRules
     /// <summary>A conformance rule's definition: its numeric parameters by name.</summary>
     public partial class PKConformanceRule
     {
-        public Dictionary<string, decimal> Parameters { get; set; } = new Dictionary<string, decimal>();
+        public PKConformanceRuleParameterList Parameters { get; set; } = new PKConformanceRuleParameterList();
     }
 }

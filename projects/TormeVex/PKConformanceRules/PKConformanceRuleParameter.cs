@@ -2,7 +2,7 @@ using System.Collections.Generic;
 using System;
 namespace TormeVex.PKConformanceRules
 {
-    public class PKConformanceRuleParameter
+    public partial class PKConformanceRuleParameter
     {
         public string Name { get; set; }
         public decimal Value { get; set; }

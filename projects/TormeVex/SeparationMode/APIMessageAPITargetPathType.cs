@@ -5,6 +5,7 @@ namespace TormeVex.SeparationMode
     {
         WTSAPI,
         MANUFACTURER_WEBAPI,
-        ERP_WEBAPI
+        ERP_WEBAPI,
+        Integration,
     }
 }
