@@ -42,6 +42,7 @@ namespace WeltaRiaEditor
         Discount,
         Promotion,
         CalculationList,
+        None,
     }
     
     public enum PriceModProperties {
@@ -95,6 +96,11 @@ namespace WeltaRiaEditor
         PricingAttribute,
         PricingDimension,
         PricingNonDimension,
+        DimAttr,
+        DimAttrPricing,
+        DimAttribute,
+        Dimensional,
+        NonDim,
     }
     
     public enum PricingVariableDimensions {
@@ -307,6 +313,9 @@ namespace WeltaRiaEditor
         Float,
         String,
         AnswerID,
+        And,
+        IsOptionCollection,
+        ValueNotInOptionCollection,
     }
     
     public enum QuestionExtraFieldType {
@@ -343,6 +352,11 @@ namespace WeltaRiaEditor
         Numeric,
         NumericWithConversion,
         NotUsed,
+        Float,
+        Integer,
+        Number,
+        SingleEntry,
+        TrueFalse,
     }
     
     public enum QuickCodeTypes {
@@ -389,6 +403,7 @@ namespace WeltaRiaEditor
         Columns,
         Rows,
         Custom,
+        SingleUnitRatio,
     }
     
     /// <summary>
@@ -486,6 +501,9 @@ namespace WeltaRiaEditor
         MullPosition,
         MullTreatment,
         Unknown,
+        ParametricParameterValue,
+        SubRule,
+        TemplateRule,
     }
     
     public enum RuleLookupQuestionSource {
@@ -506,6 +524,13 @@ namespace WeltaRiaEditor
         Dimensional,
         DimensionRule,
         ConditionalRule,
+        Basic,
+        Custom,
+        CustomCalculationErrorDatabase,
+        DatabaseLookup,
+        LookupTable,
+        Template,
+        VariantRangeLookup,
     }
     
     public enum RuleLookupUseTypes {
@@ -529,6 +554,29 @@ namespace WeltaRiaEditor
         Price,
         BOM,
         Accessory,
+        BOMDrivers,
+        BOMLookups,
+        BOMPart,
+        Calculations,
+        CloseOutPrice,
+        CompoundStandardPart,
+        CustomWindowSizeCategory,
+        DisplayPropertyOverride,
+        Drawing,
+        DrawingParameterLookupTable,
+        DrawingParameterLookups,
+        DrawingParametrics,
+        LineItemAttributes,
+        NoUse,
+        Node,
+        NodeAttributes,
+        PartPricing,
+        PricingAdjustmentLookupTable,
+        PricingGridRule,
+        PricingLookups,
+        Profiles,
+        SimpleStandardPart,
+        WindowOrDoor,
     }
     
     /// <summary>
@@ -603,6 +651,8 @@ namespace WeltaRiaEditor
         DrawingParameterDecrease,
         DrawingParameterDivide,
         QANFRCAppendLookup,
+        CustomLimitation,
+        SpecialLimitation,
     }
     
     /// <summary>
@@ -660,6 +710,24 @@ namespace WeltaRiaEditor
         Width,
         Height,
         Extension,
+        CustomWindowSizeCategory,
+        Dimension,
+        Dimensions,
+        ExtensibleCustomWindowSizeCategory,
+        ExtensibleMullion,
+        ExtensibleMullionType,
+        GrilleAppFormula,
+        GrilleAsDisplay,
+        GrillePatternFormula,
+        GroupDimensions,
+        KnowledgeTreeQuestions,
+        MULLGrilleValue,
+        SpecialQuestions,
+        StandardOptionGroup,
+        StandardOptionWrappingGroup,
+        WindowDecorations,
+        WindowDimensions,
+        Wrap,
     }
     
     /// <summary>
@@ -814,6 +882,21 @@ namespace WeltaRiaEditor
         BOMLaborBulkRule,
         BOMTimeEstimateAllocationRule,
         DrawingPresetGrilles,
+        BOM,
+        BOMFutureUse,
+        BOMWorksheets,
+        DG_3_D_PARAMETRIC,
+        DG_3_D_SET_PARAMETER_VALUE,
+        DG_3_D_SET_PARAMETRIC,
+        DetailInUse,
+        DrawingAttributes,
+        DrawingType,
+        EntryDoorGroup,
+        ImportOptions,
+        LineItemAttributes,
+        StepSets,
+        SummaryDrawingAttributes,
+        ValidateQuote,
     }
     
     /// <summary>
@@ -832,6 +915,7 @@ namespace WeltaRiaEditor
     /// </summary>
     public enum SpecialSimpleRuleQuestionTypes {
         MullValue=1,
+        IntermediatePage,
     }
     
     public enum StackingTypes {
@@ -868,6 +952,7 @@ namespace WeltaRiaEditor
         SumCatalogListPriceMods,
         PriceMod,
         SumCatalogList,
+        None,
     }
     
     /// <summary>
@@ -892,6 +977,7 @@ namespace WeltaRiaEditor
         PricingOnly,
         BOMOnly,
         BOMAndPricingOnly,
+        Unknown,
     }
     
     /// <summary>
@@ -967,6 +1053,15 @@ namespace WeltaRiaEditor
         WallType,
         Frame,
         SubUnit,
+        Catalog,
+        PRODUCT_CONFIGURATION_MULLED,
+        Product,
+        ProductComponent,
+        ProductConfig,
+        ProductTypes,
+        SubUnitTemplate,
+        Window,
+        WindowSet,
     }
     
     /// <summary>

@@ -12,5 +12,6 @@ namespace WeltaRia
         SoftWarning,
         DataMessage,
         Informational,
+        None,
     }
 }

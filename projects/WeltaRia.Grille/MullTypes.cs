@@ -149,6 +149,7 @@ namespace WeltaRia
         MID,
         NEAR_CABINET,
         TB,
-        AnswersDiffer = -1
+        AnswersDiffer = -1,
+        TUBE,
     }
 }

@@ -18,14 +18,14 @@ namespace WeltaRiaEditor.Data
                 bool usesAttributesNFormat = false;
                 switch (groupToSave.GroupType)
                 {
-                    case PricingType.AttributesPricing:
+                    case PricingType.PricingAttribute:
                         tableName = "AttrPricingGroup";
                         usesAttributesNFormat = true;
                         break;
-                    case PricingType.DimPricing:
+                    case PricingType.PricingDimension:
                         tableName = "DimPricingGroup";
                         break;
-                    case PricingType.NonDimPricing:
+                    case PricingType.PricingNonDimension:
                         tableName = "NonDimPricingGroup";
                         break;
                     case PricingType.Attribute:
@@ -110,16 +110,16 @@ namespace WeltaRiaEditor.Data
             // unmapped type leaves the query empty and nothing is deleted.
             switch (tableType)
             {
-                case PricingType.AttributesPricing:
+                case PricingType.PricingAttribute:
                     query = "DELETE FROM AttrPricingGroup WHERE GroupID = @groupId ";
                     query += "DELETE FROM AttrPricing WHERE GroupID = @groupId ";
                     query += "DELETE FROM AttrPricingN WHERE GroupID = @groupId";
                     break;
-                case PricingType.DimPricing:
+                case PricingType.PricingDimension:
                     query = "DELETE FROM DimPricingGroup WHERE GroupID = @groupId ";
                     query += "DELETE FROM dimpricing WHERE GroupID = @groupId";
                     break;
-                case PricingType.NonDimPricing:
+                case PricingType.PricingNonDimension:
                     query = "DELETE FROM NonDimPricingGroup WHERE GroupID = @groupId ";
                     query += "DELETE FROM nondimpricing WHERE GroupID = @groupId";
                     break;
@@ -208,7 +208,7 @@ namespace WeltaRiaEditor.Data
             // still appended to that empty text.
             switch (tableType)
             {
-                case PricingType.AttributesPricing:
+                case PricingType.PricingAttribute:
                     if (attributesTableFormat == AttributesTableFormat.TraditionalTable)
                     {
                         tableName = "AttrPricing";
@@ -222,12 +222,12 @@ namespace WeltaRiaEditor.Data
                         orderClause = "pricecode, attr1, attr2";
                     }
                     break;
-                case PricingType.DimPricing:
+                case PricingType.PricingDimension:
                     tableName = "dimpricing";
                     sqlQuery = string.Format("SELECT ID, pricecode, width, height, price, fldDesc, EffectiveDate, BizSegment, groupid, PriceBook, ProdGroupID, TotalWidthAndHeight FROM {0} ", tableName);
                     orderClause = "pricecode, width, height, EffectiveDate";
                     break;
-                case PricingType.NonDimPricing:
+                case PricingType.PricingNonDimension:
                     tableName = "nondimpricing";
                     sqlQuery = string.Format("SELECT ID, pricecode, price, flddesc, EffectiveDate, BizSegment, groupid, PriceBook, ProdGroupID FROM {0} ", tableName);
                     orderClause = "pricecode, EffectiveDate";
@@ -297,7 +297,7 @@ namespace WeltaRiaEditor.Data
                         deleteQuery = "DELETE FROM Attributes WHERE GroupId = @groupId";
                     }
                 }
-                else if (tableType == PricingType.AttributesPricing)
+                else if (tableType == PricingType.PricingAttribute)
                 {
                     if (attributesTableFormat == AttributesTableFormat.TraditionalTable)
                     {
@@ -346,7 +346,7 @@ namespace WeltaRiaEditor.Data
                     // This is... not great from a performance perspective, but to avoid losing any user data we assign new rowNumbers.
                     // To avoid changing this for an prior code being unaware of this or for the case where RowNumber was already 
                     // manually assigned, we only do this for the N tables that are new in parent-child Paradigm.
-                    if (attributesTableFormat == AttributesTableFormat.FixedColumnName && (tableType == PricingType.AttributesPricing || tableType == PricingType.Attribute))
+                    if (attributesTableFormat == AttributesTableFormat.FixedColumnName && (tableType == PricingType.PricingAttribute || tableType == PricingType.Attribute))
                     {
                         // The RowNumber column must exist in the table whenever the
                         // fixed-column-name format is used with these two types, or the indexer
@@ -400,7 +400,7 @@ namespace WeltaRiaEditor.Data
                     // leaves us with yet another variant range lookup behavior where dimension pricing is different from
                     // dimension range pricing but that is due to a relatively poor table design on the product side and 
                     // unfortunately we must delay a cleanup here for a bigger product design overhaul.
-                    if (tableType == PricingType.DimPricing || tableType == PricingType.DimAttrPricing)
+                    if (tableType == PricingType.PricingDimension || tableType == PricingType.DimAttrPricing)
                     {
                         // These three columns must exist for both dimension types, or the indexer
                         // throws before any row is written.

@@ -930,7 +930,7 @@ namespace WeltaRiaEditor.Data
                     command.Parameters["@RuleOrder"].Value = rule.RuleOrder;
                     command.ExecuteNonQuery();
 
-                    rule.Dirty = NomenclatureRule.DirtyStatus.Clean;
+                    rule.Dirty = NomenclatureRule.DirtyStatus.None;
                 }
             }
         }

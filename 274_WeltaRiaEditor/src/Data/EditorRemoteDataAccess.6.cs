@@ -228,7 +228,7 @@ namespace WeltaRiaEditor.Data
                     // The rule is marked clean only after all its mappings are written; an
                     // exception partway leaves it and the later rules dirty. Nothing here runs
                     // inside a transaction, so rules saved before a failure stay saved.
-                    rule.Dirty = NomenclatureRule.DirtyStatus.Clean;
+                    rule.Dirty = NomenclatureRule.DirtyStatus.None;
                 }
             }
         }

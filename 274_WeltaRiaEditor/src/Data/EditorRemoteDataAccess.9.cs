@@ -356,28 +356,28 @@ namespace WeltaRiaEditor.Data
 								{
 									switch (NewTemplate.Type)
 									{
-										case TemplateTypes.SERIES: // Its a series, Matching IDs
+										case TemplateTypes.Series: // Its a series, Matching IDs
 											if (SeriesIDs.Contains(NewTemplate.ID))
 											{
 												ReturnList.Add(NewTemplate);
 											}
 
 											break;
-										case TemplateTypes.PRODUCT_TYPE:
+										case TemplateTypes.ProductType:
 											if (ProdTypeIDs.Contains(NewTemplate.ID))
 											{
 												ReturnList.Add(NewTemplate);
 											}
 
 											break;
-										case TemplateTypes.SHAPE:
+										case TemplateTypes.Shape:
 											if (ShapeIDs.Contains(NewTemplate.ID))
 											{
 												ReturnList.Add(NewTemplate);
 											}
 
 											break;
-										case TemplateTypes.PRODUCT_CONFIGURATION:
+										case TemplateTypes.ProductConfiguration:
 											if (ProdConfigIDs.Contains(NewTemplate.ID))
 											{
 												ReturnList.Add(NewTemplate);
@@ -442,7 +442,7 @@ namespace WeltaRiaEditor.Data
 			if (eType == TemplateTypes.PRODUCT_CONFIGURATION_MULLED)
 			{
 				// Mulled product configurations use the product-type templates.
-				eType = TemplateTypes.PRODUCT_TYPE;
+				eType = TemplateTypes.ProductType;
 			}
 
 			// The filter is built as text from an enum value and a bool, so no caller-supplied
@@ -469,7 +469,7 @@ namespace WeltaRiaEditor.Data
 			// Templates/SELECT
 			if (eType == TemplateTypes.PRODUCT_CONFIGURATION_MULLED)
 			{
-				eType = TemplateTypes.PRODUCT_TYPE;
+				eType = TemplateTypes.ProductType;
 			}
 
 			var WhereString = "Templates.Type = " + ((int) eType).ToString();
@@ -503,7 +503,7 @@ namespace WeltaRiaEditor.Data
 
 			if (type == TemplateTypes.PRODUCT_CONFIGURATION_MULLED)
 			{
-				type = TemplateTypes.PRODUCT_TYPE;
+				type = TemplateTypes.ProductType;
 			}
 
 			if (cache != null)

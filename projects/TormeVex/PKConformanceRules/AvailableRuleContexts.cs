@@ -6,6 +6,9 @@ namespace TormeVex.PKConformanceRules
         PKDatabaseRules,
         PKTestRules,
         UnitTestRules,
+        PKEditorPKTests,
+        PKEditorUnitTests,
+        PartsLibrary,
 
     }
 }

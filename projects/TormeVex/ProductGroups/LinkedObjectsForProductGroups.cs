@@ -150,6 +150,7 @@ namespace TormeVex.ProductGroups
         Mull_HorizMull,
         Mull_VertMull,
         HorizMullOption,
-        VertMullOption
+        VertMullOption,
+        MullValue,
     }
 }
