@@ -561,6 +561,9 @@ namespace TormeVex
         LinearFootageUnit,
         None,
         Configurable_WIP,
+        ModelDefined,
+        CatalogConfigurator,
+        Electrical,
     }
 
     public enum ContactShippingRequiredField

@@ -545,6 +545,7 @@ namespace ZALDETIA.SchedulerNET
     {
         WorkOrderPlanShipDate = 0,
         ShipmentShipDate = 1,
+        ShippedDate,
     }
     #endregion
 }

@@ -220,8 +220,8 @@ namespace ZALDETIA.SchedulerNET
 							WorkOrder newOrder = order.CloneMe();
 							// Zero makes AddSplitWorkOrder treat the clone as a new record rather
 							// than an update of the source order.
-							newOrder.WorkOrderID = 0;
-							newOrder.WorkOrderIndex = counter;
+							newOrder.WorkOrderID = "0";
+							newOrder.WorkOrderIndex = (int)counter;
 							newOrder.WorkOrderNumber = newWoNum;
 							// Marks each clone as one unit, so a later SplitWorkOrderNonConfigured
 							// call rejects it as already split.
@@ -243,7 +243,7 @@ namespace ZALDETIA.SchedulerNET
 							// The caller's order object is overwritten in turn with each split's
 							// identity. On return it holds the last split's ID and number, not the
 							// original's.
-							order.WorkOrderID = currentList.WorkOrderID;
+							order.WorkOrderID = currentList.WorkOrderID.ToString();
 							order.WorkOrderNumber = currentList.WorkOrderNumber;
 							order.WorkOrderQty = currentList.WorkOrderQty;
 							order.WorkOrderIndex = currentList.WorkOrderIndex;
@@ -546,11 +546,11 @@ namespace ZALDETIA.SchedulerNET
 						{
 							// Unsplit orders take the displayed value from storage; split orders
 							// show the date just chosen as a short date string.
-							order.WOCompletedDate = m_oDataAccess.GetWorkOrderValue(order.LineItemID, GetWorkOrderValueType.CompletionBy);
+							order.WOCompletedDate = Convert.ToDateTime(m_oDataAccess.GetWorkOrderValue(order.LineItemID, GetWorkOrderValueType.CompletionBy));
 						}
 						else
 						{
-							order.WOCompletedDate = form.SelectedDate.ToShortDateString();
+							order.WOCompletedDate = form.SelectedDate.Date;
 						}
 					}
 				}
@@ -591,11 +591,11 @@ namespace ZALDETIA.SchedulerNET
 						order.LoadDate = form.SelectedDate;
 						if (!m_oDataAccess.IsWorkOrderSplit(order.LineItemID))
 						{
-							order.WOLoadDate = m_oDataAccess.GetWorkOrderValue(order.LineItemID, GetWorkOrderValueType.LoadBy);
+							order.WOLoadDate = Convert.ToDateTime(m_oDataAccess.GetWorkOrderValue(order.LineItemID, GetWorkOrderValueType.LoadBy));
 						}
 						else
 						{
-							order.WOLoadDate = form.SelectedDate.ToShortDateString();
+							order.WOLoadDate = form.SelectedDate.Date;
 						}
 					}
 				}

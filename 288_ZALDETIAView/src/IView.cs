@@ -29,7 +29,9 @@ namespace ZALDETIA.View
     Location,
     ActualDateCompleted,
     RushOrder,
-    SubLocation
+    SubLocation,
+    CompletionBy,
+    LoadBy
   }
 
   public enum BrabeRenTableAlteredV2Schema

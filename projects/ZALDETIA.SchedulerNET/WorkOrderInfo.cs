@@ -1,14 +1,21 @@
-using System;
-using TormeVex;
+using System.Collections.Generic;
+using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>A work order of a shipment as the load-to-shipment scan reads it from the shipment's rows, which no part holds.</summary>
-    public class WorkOrderInfo
+    /// <summary>
+    /// A work order as the scans and the split read it from the scheduler's rows, which no part
+    /// holds: the model's work order with its number as the rows hold it and whether it is loaded on
+    /// its shipment.
+    /// </summary>
+    public class WorkOrderInfo : WorkOrder
     {
-        public int WorkOrderID { get; set; }
-        public Guid LineItemID { get; set; }
-        public ConfiguratorTypes ConfiguratorType { get; set; }
+        public new int WorkOrderID { get; set; }
         public bool IsLoaded { get; set; }
+    }
+
+    /// <summary>The work orders a scan or a split reads.</summary>
+    public class WorkOrderInfoList : List<WorkOrderInfo>
+    {
     }
 }

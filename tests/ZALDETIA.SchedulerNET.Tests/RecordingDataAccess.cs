@@ -36,6 +36,72 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
         }
 
+        public HashSet<Guid> SplitLineItems = new HashSet<Guid>();
+        public Dictionary<Guid, WorkOrderInfoList> StoredSplits = new Dictionary<Guid, WorkOrderInfoList>();
+        public Dictionary<Guid, string> ReleasedRuns = new Dictionary<Guid, string>();
+        public HashSet<Guid> ChangedShipDates = new HashSet<Guid>();
+
+        public override bool IsItemMTO(Guid LineItemID) { return false; }
+
+        public override bool IsWorkOrderSplit(Guid LineItemID) { return SplitLineItems.Contains(LineItemID); }
+
+        public override bool IsWorkOrderSplitExist(Guid LineItemID) { return StoredSplits.ContainsKey(LineItemID); }
+
+        public override void UpdateSplitFlag(Guid LineItemID, bool SplitFlag)
+        {
+            Writes.Add("split flag " + SplitFlag);
+            SplitLineItems.Add(LineItemID);
+        }
+
+        public override void AddSplitWorkOrder(WorkOrder Order, bool Tracking)
+        {
+            Writes.Add("split " + Order.WorkOrderID + " " + Order.WorkOrderNumber + " qty " + Order.WorkOrderQty);
+        }
+
+        public override WorkOrderInfoList GetWorkOrderIDs(Guid LineItemID) { return StoredSplits[LineItemID]; }
+
+        public override WorkOrderList GetSplitWorkOrdersForTracking(Guid LineItemID) { return new WorkOrderList(StoredSplits[LineItemID]); }
+
+        public override string GetReleasedProductionRunForLineItem(Guid LineItemID)
+        {
+            return ReleasedRuns.ContainsKey(LineItemID) ? ReleasedRuns[LineItemID] : "None";
+        }
+
+        public override void RemoveWorkOrderFromProductionRunByName(WorkOrder Order, string ProductionRunName)
+        {
+            Writes.Add(Order.WorkOrderNumber + " off " + ProductionRunName);
+        }
+
+        public override void UpdateScheduledStatus(WorkOrder Order, ScheduledStatus OldStatus, ScheduledStatus NewStatus)
+        {
+            Writes.Add(Order.WorkOrderNumber + " " + OldStatus + " to " + NewStatus);
+        }
+
+        public override WorkOrderList GetWorkOrdersWithChangedShipDate(WorkOrderList WorkOrders, DateTime Date, ShipDateCheckTypes CheckType)
+        {
+            return new WorkOrderList(WorkOrders.FindAll(o => ChangedShipDates.Contains(o.LineItemID)));
+        }
+
+        public override void SendWorkOrdersToShipDateComQueue(WorkOrderList WorkOrders, string Notes)
+        {
+            WorkOrders.ForEach(o => Writes.Add("notify " + o.WorkOrderNumber));
+        }
+
+        public override void SetShipDate(WorkOrderList WorkOrders, DateTime Date, bool ActualShipDate, string Notes)
+        {
+            Writes.Add((ActualShipDate ? "ship " : "plan ship ") + Date.ToString("MM/dd") + " " + string.Join(",", WorkOrders.ConvertAll(o => o.WorkOrderNumber)));
+        }
+
+        public override bool IsInClosedShipment(string WorkOrderID) { return false; }
+
+        public override WorkOrderInfoList ScanWorkOrderAsComplete(Guid UserID, Guid MachineID, string WorkOrderNumber, string Location, string SubLocation,
+            bool UpdateChildAssemblies, int Status, int SectionsComplete, Guid? QuoteID, int? UpdateQuantity, bool UpdateStatus, bool FromShipping,
+            bool FromQueue, string ShipmentNumber, string AssemblyInstanceNumber, string PartSequenceNumber, bool Report, bool FromWorkOrderManager = false)
+        {
+            Writes.Add("complete " + WorkOrderNumber + " as " + (ScheduledStatus)Status);
+            return new WorkOrderInfoList();
+        }
+
         public override void UpdateAssemblyViewItemPMS(List<AssemblySequence> Sequences, string Bin, string Cart)
         {
             foreach (AssemblySequence sequence in Sequences)
