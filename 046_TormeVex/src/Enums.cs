@@ -42,7 +42,8 @@ namespace TormeVex
     {
         Never,
         OrderedVendorQuotesOnly,
-        Always
+        Always,
+        AllowPricingChangesAndDeepQuoteCloning
     }
     
     /// <summary>

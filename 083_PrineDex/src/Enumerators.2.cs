@@ -11,7 +11,9 @@ namespace PrineDex
     {
         None = 0,
         DeferredScreen = 0x1,
-        FieldInstall = 0x2
+        FieldInstall = 0x2,
+        WasReleasedDuringDelayedInstallationRelease = 0x4,
+        AddScreensWhenDelayedReleaseScheduled = 0x8
     }
 
     /// <summary>

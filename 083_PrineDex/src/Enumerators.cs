@@ -18,7 +18,11 @@ namespace PrineDex
         [System.ComponentModel.Description("Deferred Screens")]
         DeferredScreen = 1,
         [System.ComponentModel.Description("Trip")]
-        Trip = -1
+        Trip = -1,
+        [System.ComponentModel.Description("Initial Setup Charge Only")]
+        InitialSetupChargeOnly = 2,
+        [System.ComponentModel.Description("Service Order Released With Deferred Screens")]
+        ServiceOrderReleasedWithDeferredScreens = 3
     }
 
 }

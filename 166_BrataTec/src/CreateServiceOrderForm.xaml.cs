@@ -112,7 +112,7 @@ namespace BrataTec
                 btnOK.IsEnabled = false;
             }
 
-            m_oEditItemShared = new EditItemShared(m_oAppObject, m_oProgrammingPoints);
+            m_oEditItemShared = new EditItemShared(m_oAppObject, m_oProgrammingPoints, null);
 
             // Set the title
             Title = BrataTec.Resources.Strings.DelayedReleaseFormHeader;
@@ -213,7 +213,7 @@ namespace BrataTec
                         try
                         {
                             clsQuotation oQuote = new clsQuotation();
-                            m_oSimpleQuoteOperations.LoadQuote(quoteInfo.QuoteID, ref oQuote, true, false, m_oAppObject.AppConfig.ApplicationName);
+                            m_oSimpleQuoteOperations.LoadQuote(quoteInfo.QuoteID, ref oQuote, true, false, m_oAppObject.AppConfig.ApplicationName, true);
 
                             ZALDETIA.HelperClasses.QuoteServiceOrderHelper.ApplyBrandFiltering(m_oAppObject, oQuote);
 
@@ -459,7 +459,7 @@ namespace BrataTec
                 }
                 // This clone is taken before any masters are removed. The alternate screen masters
                 // are collected in it.
-                clsQuotation deferredScreensChildQuote = childQuote.SmartClone(false);
+                clsQuotation deferredScreensChildQuote = childQuote.SmartClone(false, false);
                 foreach (clsLineItemMaster oLIM in limsToConsider)
                 {
                     // If there is at least one line item selected from this line item master...
@@ -568,7 +568,7 @@ namespace BrataTec
                 // Shallow-clone to fail with "One or more matching Line Item ID not found while trying to copy logic for service order". 
                 // It was because the "-1" line item was not getting copied over to "-1" child
                 TormeVex.Quotation.clsQuotation parentQuoteTemp = new TormeVex.Quotation.clsQuotation();
-                m_oSimpleQuoteOperations.LoadQuote(parentQuote.QuotationID, ref parentQuoteTemp, true, false, m_oAppObject.AppConfig.ApplicationName);
+                m_oSimpleQuoteOperations.LoadQuote(parentQuote.QuotationID, ref parentQuoteTemp, true, false, m_oAppObject.AppConfig.ApplicationName, true);
                 ZALDETIA.HelperClasses.QuoteServiceOrderHelper.ApplyBrandFiltering(m_oAppObject, parentQuoteTemp);
 
                 ZALDETIA.HelperClasses.QuoteHelper.SaveChildQuote(parentQuoteTemp, childQuote, m_oAppObject, m_oSimpleQuoteOperations, m_oProgrammingPoints);
@@ -582,11 +582,11 @@ namespace BrataTec
 
                 // Create the service order
                 string error = string.Empty;
-                WeltaRia.WebCommon.LineItemMasterHashCodeList hashcodes = new WeltaRia.WebCommon.LineItemMasterHashCodeList();
+                TormeVex.LineItemMasterHashCodeList hashcodes = new TormeVex.LineItemMasterHashCodeList();
                 try
                 {
                     if (m_oAppObject.RemoteDataAccess.DoGetHashCodesForLineItemMasters(ref hashcodes, m_oAppObject.User.MachineID,
-                                                                                       m_oAppObject.User.UserID, childQuote.QuotationID) == WeltaRia.WebCommon.ReturnCodes.Satisfactory)
+                                                                                       m_oAppObject.User.UserID, childQuote.QuotationID) == WeltaRia.WebCommon.ReturnCodes.Success)
                     {
                         string orderData = string.Empty;
                         m_oAppObject.RemoteDataAccess.DoOrder(childQuote, ref orderData, hashcodes, Guid.Empty, true);
@@ -683,7 +683,7 @@ namespace BrataTec
                 if (lineToCopyFrom != null)
                 {
                     // All extra fields are copied except the last index.
-                    for (int n = 0; n < oLI.ExtraFields.Count - 1; n++)
+                    for (int n = 0; n < oLI.ExtraFields.Length - 1; n++)
                     {
                         oLI.ExtraFields[n] = lineToCopyFrom.ExtraFields[n];
                     }

@@ -332,7 +332,7 @@ namespace BrataTec
                 // other values.
                 if (value == SetupChargeTypeCode.InitialSetupChargeOnly)
                 {
-                    this.cbServiceType.Items.Add(new clsNameValue(LandedCostLib.GetEnumDescription(value), ((int)value).ToString()));
+                    this.cbServiceType.Items.Add(new clsNameValue(ZALDETIA.SchedulerNET.LandedCostLib.GetEnumDescription(value), ((int)value).ToString()));
                 }
             }
         }

@@ -8,6 +8,7 @@ namespace TormeVex
         Note3,
         Note4,
         Note5,
-        Note6
+        Note6,
+        Query
     }
 }

@@ -3,7 +3,7 @@ using System.Xml;
 namespace TormeVex
 {
     /// <summary>Reads a quote's or line's notes field: &lt;notes&gt;&lt;note1&gt;..&lt;/note1&gt;..&lt;note6&gt;..&lt;/note6&gt;&lt;/notes&gt;.</summary>
-    public static class NotesHelper
+    public static partial class NotesHelper
     {
         /// <summary>The text of note field noteNumber (notes/noteN); empty when the field is missing.</summary>
         public static string GetTextFromNotesField(string notesField, int noteNumber)

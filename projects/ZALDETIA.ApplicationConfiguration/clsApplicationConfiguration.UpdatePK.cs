@@ -32,6 +32,7 @@ namespace ZALDETIA.ApplicationConfiguration
         {
             switch (Name)
             {
+                case "NoteStructure": NoteStructure = (TormeVex.NoteStructureVersion)System.Enum.Parse(typeof(TormeVex.NoteStructureVersion), sValue, true); break;
                 case "AllowIncrementalInsert": AllowIncrementalInsert = bValue; break;
                 case "AllowReturnsOnServiceOrders": AllowReturnsOnServiceOrders = bValue; break;
                 case "DisallowCustomerMarkupForManualLines": DisallowCustomerMarkupForManualLines = bValue; break;

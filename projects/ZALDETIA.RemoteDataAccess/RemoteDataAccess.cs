@@ -16,7 +16,7 @@ namespace ZALDETIA.RemoteDataAccess
     /// the application's configuration, for the signed-in user. Only the members the built files
     /// call are here.
     /// </summary>
-    public class RemoteDataAccess
+    public partial class RemoteDataAccess
     {
         private clsApplicationConfiguration m_oAppConfig;
         private clsUser m_oUser;

@@ -14,5 +14,6 @@ namespace TormeVex.Quotation
         FieldService,
         Service,
         ServiceOrder,
+        ServiceOrderWithOpenQuantities,
     }
 }

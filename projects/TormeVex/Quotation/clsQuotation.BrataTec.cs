@@ -1,0 +1,80 @@
+using System;
+using System.Globalization;
+
+namespace TormeVex.Quotation
+{
+    /// <summary>The quote members 166's delayed release (service orders) calls.</summary>
+    public partial class clsQuotation
+    {
+        /// <summary>What the quote's extra fields hold, by index.</summary>
+        public enum QuoteExtraFieldsIndexes
+        {
+            /// <summary>The delayed release flags (DelayedReleaseQuoteCompletedFlag), as 044 reads ExtraFields[5].</summary>
+            QuoteExcludesDelayedScreenLineItems = 5
+        }
+
+        public void SetSpecialHeaderDataDate(string name, DateTime value)
+        {
+            SetSpecialHeaderData(name, value.ToString(CultureInfo.InvariantCulture));
+        }
+
+        /// <summary>
+        /// A new quote of the given kind made from this one: its lines are copies with new IDs, each
+        /// pointing at the line it came from (SourceLineItemMaster, SourceLineItem), and this quote
+        /// is its parent.
+        /// </summary>
+        public clsQuotation CreateChildQuote(ChildQuoteTypes childType, bool deepClone)
+        {
+            clsQuotation child = SmartClone(true, deepClone);
+            child.QuotationID = Guid.NewGuid();
+            child.ChildType = childType;
+            child.ParentQuotes = new QuoteRelationShipList();
+            child.ChildQuotes = new QuoteRelationShipList();
+            child.ParentQuotes.Add(new QuoteRelationShip { ParentID = QuotationID, ChildID = child.QuotationID, ParentQuoteNumber = QuoteNumber, ChildType = childType });
+            foreach (clsLineItemMaster master in child.LineItemMasters)
+            {
+                master.SourceLineItemMaster = master.LineItemMasterID;
+                master.LineItemMasterID = Guid.NewGuid();
+                foreach (clsLineItem line in master.GetAllLineItems())
+                {
+                    line.SourceLineItem = line.LineItemID;
+                    line.LineItemID = Guid.NewGuid();
+                }
+            }
+            return child;
+        }
+
+        /// <summary>Prepares copied lines to be saved as new ones: their locks cleared, their prices zeroed when asked.</summary>
+        public void ResetLIMFieldsForCopy(bool resetPrices, bool resetLocks, bool deepClone, bool keepNumbers)
+        {
+            foreach (clsLineItemMaster master in LineItemMasters)
+            {
+                if (resetLocks)
+                    master.IsLocked = false;
+                foreach (clsLineItem line in master.GetAllLineItems())
+                {
+                    if (resetLocks)
+                        line.IsLocked = false;
+                    if (resetPrices)
+                        line.ListPrice = line.DealerPrice = line.CustomerPrice = 0;
+                }
+            }
+        }
+
+        /// <summary>Removes the lines whose quantity is zero or less.</summary>
+        public void ClearZeroQuantityLineItemMasters()
+        {
+            LineItemMasters.RemoveAll(master => master.Quantity <= 0);
+        }
+
+        public void RemoveZeroQuantityLineItemMasters()
+        {
+            ClearZeroQuantityLineItemMasters();
+        }
+
+        public void RemoveLineItemMastersWithNoLineItems()
+        {
+            LineItemMasters.RemoveAll(master => master.LineItems.Count == 0);
+        }
+    }
+}
