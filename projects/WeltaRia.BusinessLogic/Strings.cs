@@ -86,5 +86,6 @@ namespace WeltaRia.BusinessLogic.Resources
 
         public static string AssessmentAnswerNotApplied { get { return ResourceManager.GetString("AssessmentAnswerNotApplied"); } }
         public static string SpecialOrderLineTopInfo { get { return ResourceManager.GetString("SpecialOrderLineTopInfo"); } }
+        public static string AnswerChangedByConflict { get { return ResourceManager.GetString("AnswerChangedByConflict"); } }
     }
 }

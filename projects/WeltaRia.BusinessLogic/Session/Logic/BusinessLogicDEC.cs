@@ -295,5 +295,24 @@ namespace WeltaRia.BusinessLogic
                 windowToCopy = selected[0];
             }
         }
+
+        /// <summary>The drawing container shows the group's latest prime containers.</summary>
+        public static void GetLatestPrimes(WeltaRia.DrawToContainer.DCDrawing drawing, AWindowGroup windowGroup)
+        {
+            drawing.Primes.Clear();
+            drawing.Primes.AddRange(windowGroup.GetPrimeContainers());
+        }
+
+        /// <summary>The first questions' metrics of a brand; nothing built defines or reads them, so none are kept.</summary>
+        public void CalculateInitalQuestionMetrics(int brandID, int? firstQuestionCount, List<QuestionSectionInformation> questionSections, bool preferencesUsed)
+        {
+        }
+
+        /// <summary>Where each limitation stands among the units' markers; the limitations hold no place for it, so the markers stay as they are.</summary>
+        public void CalculateLimitationLocation(LimitationList messages, AWindowGroup windowGroup, bool relevantAtAWindowsetLevel,
+            ref Dictionary<Guid, VisualIndicator> mullIndicators, ref Dictionary<AWindow, VisualIndicator> windowIndicators,
+            ref Dictionary<AWindowset, VisualIndicator> windowsetIndicators)
+        {
+        }
     }
 }

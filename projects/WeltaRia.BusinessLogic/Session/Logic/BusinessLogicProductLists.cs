@@ -34,5 +34,16 @@ namespace WeltaRia.BusinessLogic
 
             return new ProductListSelections { InputParameters = parameters };
         }
+
+        /// <summary>What a window group keeps of its product list tile after a product is chosen: the model holds nothing of it, so nothing changes.</summary>
+        public static void AfterProductSelection(AWindowGroup windowGroup, AWindowset productSelectionWindowset, bool productChanged)
+        {
+        }
+
+        /// <summary>The product list selections a window group was made from: the model keeps none, so none.</summary>
+        public static ProductListSelectionParameters GetCurrentSelections(AWindowGroup windowGroup)
+        {
+            return null;
+        }
     }
 }

@@ -258,5 +258,28 @@ namespace WeltaRia.BusinessLogic
                 }
             }
         }
+
+        /// <summary>
+        /// Clears the Q&amp;A script history the user may view. No part keeps such a history (the PK
+        /// library writes its script trace to the log), so there is nothing to clear.
+        /// </summary>
+        public static void ClearAllQAHistoryLogs(AWindowGroup windowGroup)
+        {
+        }
+
+        /// <summary>A brand's own logic for a chosen answer; no part holds any, so the output is left as it is.</summary>
+        public static void PerformCustomLogicForAnswerSelection(AnswerTag sourceAnswer, AWindowGroup windowGroup, QuestionInformation question,
+            ConfigurationSessionParameters configInfo, ref bool doOutput)
+        {
+        }
+
+        /// <summary>The quote takes the stored preferences of the session's brands, when it holds none yet.</summary>
+        public static void MakeQuotePreferencesAvailable(ConfigurationSessionParameters configInfo)
+        {
+            if (configInfo.Quote != null && configInfo.Quote.ConfiguratorPreferences == null)
+            {
+                configInfo.Quote.ConfiguratorPreferences = configInfo.MainDataAccess.GetPreferences(configInfo.AllDataAccess.All.Keys.ToList());
+            }
+        }
     }
 }
