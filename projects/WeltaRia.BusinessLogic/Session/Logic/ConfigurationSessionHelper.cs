@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using TormeVex;
+using WeltaRia.Data;
 using TormeVex.PerformanceData;
 using TormeVex.Quotation;
 
@@ -280,6 +281,73 @@ namespace WeltaRia.BusinessLogic
             {
                 configInfo.Quote.ConfiguratorPreferences = configInfo.MainDataAccess.GetPreferences(configInfo.AllDataAccess.All.Keys.ToList());
             }
+        }
+
+        /// <summary>
+        /// The window group a line was configured as: a new group of the session's kind on the
+        /// line's brand, loaded from the line's text (checking it against the brand's latest PK when
+        /// asked; what that changed comes back as the message).
+        /// </summary>
+        public static AWindowGroup ConvertExistingLIMToWG(ConfigurationSessionParameters configInfo, clsLineItemMaster lim, bool checkPKUpdate, out string pkUpdateMessage)
+        {
+            var windowGroup = AddFormBusinessLogic.GetNewWindowGroupFromExistingGroup(DataAccessForBrand(configInfo, lim.BrandID), configInfo.WindowGroup);
+            pkUpdateMessage = windowGroup.LoadSerialization(lim.UnitConfiguration, checkPKUpdate);
+            return windowGroup;
+        }
+
+        /// <summary>The assessment a line was configured from, on its brand; none when the line keeps none.</summary>
+        public static AWindowGroup InitializeAssessment(ConfigurationSessionParameters configInfo, ConfigurationSessionContexts context,
+            clsLineItemMaster nextLIM, SubsessionContextInformation subconfiguratorContext)
+        {
+            if (nextLIM == null || nextLIM.TouchQuote == null || !nextLIM.TouchQuote.HasAssessmentUnitConfiguration())
+            {
+                return null;
+            }
+
+            var assessment = AddFormBusinessLogic.GetNewWindowGroupFromExistingGroup(DataAccessForBrand(configInfo, nextLIM.TouchQuote.AssessmentBrandID), configInfo.WindowGroup);
+            assessment.LoadSerialization(nextLIM.TouchQuote.AssessmentUnitConfiguration, false);
+            return assessment;
+        }
+
+        /// <summary>
+        /// The window group the session starts on: an edited line's group loaded from its text (with
+        /// an untouched copy as the original), a line built from its assessment the assessment's
+        /// group (the assessment is forced when a new line has one), else the new group the session
+        /// was handed. No favorite or clone is chosen here.
+        /// </summary>
+        public static AWindowGroup InitializeWindowGroup(ConfigurationSessionContexts context, ConfigurationSessionParameters configInfo, clsLineItemMaster nextLIM,
+            AWindowGroup assessmentWindowGroup, out AnswerTag cloneOrFavoriteTag, out bool forceAssessment, out bool forceFavorite,
+            out AWindowGroup originalEditWindowGroup, out AWindowGroup originalEditWindowGroupCopy)
+        {
+            cloneOrFavoriteTag = null;
+            forceFavorite = false;
+            forceAssessment = false;
+            originalEditWindowGroup = null;
+            originalEditWindowGroupCopy = null;
+            string pkUpdateMessage;
+
+            if (context == ConfigurationSessionContexts.EditLine && !string.IsNullOrEmpty(nextLIM.UnitConfiguration))
+            {
+                originalEditWindowGroup = ConvertExistingLIMToWG(configInfo, nextLIM, false, out pkUpdateMessage);
+                originalEditWindowGroupCopy = originalEditWindowGroup;
+                return ConvertExistingLIMToWG(configInfo, nextLIM, true, out pkUpdateMessage);
+            }
+
+            if (assessmentWindowGroup != null && (context == ConfigurationSessionContexts.BuildFromAssessment || context == ConfigurationSessionContexts.NewLine))
+            {
+                forceAssessment = context == ConfigurationSessionContexts.NewLine;
+                var windowGroup = AddFormBusinessLogic.GetNewWindowGroupFromExistingGroup((IAppDataAccess)assessmentWindowGroup.DataAccess, configInfo.WindowGroup);
+                windowGroup.LoadSerialization(nextLIM.TouchQuote.AssessmentUnitConfiguration, false);
+                return windowGroup;
+            }
+
+            return configInfo.WindowGroup;
+        }
+
+        private static IAppDataAccess DataAccessForBrand(ConfigurationSessionParameters configInfo, int brandID)
+        {
+            IAppDataAccess dataAccess;
+            return configInfo.AllDataAccess != null && configInfo.AllDataAccess.All.TryGetValue(brandID, out dataAccess) ? dataAccess : configInfo.MainDataAccess;
         }
     }
 }
