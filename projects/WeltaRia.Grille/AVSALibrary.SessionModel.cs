@@ -3,9 +3,10 @@ using WeltaRia.BusinessLogic;
 namespace WeltaRia
 {
     /// <summary>
-    /// The hooks a PK library overrides when the session builds more lines or copies a unit into
-    /// mulling sites: the model lets no question differ between built lines and sets nothing
-    /// more up for a copy.
+    /// The hooks a PK library overrides when the session builds more lines, copies a unit into
+    /// mulling sites, takes a touch quote's takeoff after product selection or presets a
+    /// nomenclature's dimensions: the model lets no question differ between built lines and
+    /// changes nothing more.
     /// </summary>
     public abstract partial class AVSALibrary
     {
@@ -14,6 +15,14 @@ namespace WeltaRia
         }
 
         public virtual void MullCopyWindowsetSetup(MullCopyWindowsetParameters parameters)
+        {
+        }
+
+        public virtual void FromTakeoffAfterProductSelection(FromTakeoffAfterProductSelectionParameters parameters)
+        {
+        }
+
+        public virtual void ApplyNomenclatureDimensions(ApplyNomenclatureDimensionsParameters parameters)
         {
         }
     }
