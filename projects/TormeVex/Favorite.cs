@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex
 {
-    public class Favorite
+    public partial class Favorite
     {
         public TormeVex.FavoriteActions UserAction { get; set; }
 

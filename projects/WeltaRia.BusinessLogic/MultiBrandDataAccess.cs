@@ -4,7 +4,7 @@ using WeltaRia.Data;
 namespace WeltaRia.BusinessLogic
 {
     /// <summary>The configurator's data access of each active brand, by brand ID.</summary>
-    public class MultiBrandDataAccess
+    public partial class MultiBrandDataAccess
     {
         public MultiBrandDataAccess(Dictionary<int, IAppDataAccess> dataAccessByBrand)
         {

@@ -5,7 +5,8 @@ namespace WeltaRia
     /// <summary>
     /// The hooks a PK library overrides when the session builds more lines, copies a unit into
     /// mulling sites, takes a touch quote's takeoff after product selection or presets a
-    /// nomenclature's dimensions: the model lets no question differ between built lines and
+    /// nomenclature's dimensions, or syncs one window set's answers
+    /// into another: the model lets no question differ between built lines and
     /// changes nothing more.
     /// </summary>
     public abstract partial class AVSALibrary
@@ -23,6 +24,14 @@ namespace WeltaRia
         }
 
         public virtual void ApplyNomenclatureDimensions(ApplyNomenclatureDimensionsParameters parameters)
+        {
+        }
+
+        public virtual void BeforeSyncWindowSetData(SyncWindowSetDataParameters Params)
+        {
+        }
+
+        public virtual void AfterSyncWindowSetData(SyncWindowSetDataParameters Params)
         {
         }
     }

@@ -30,6 +30,15 @@ namespace WeltaRia
                 DataAccess.CurrentBrandID);
         }
 
+        /// <summary>
+        /// The group's drawing as the session shows it. The session passes false, and nothing tells
+        /// what the flag changes: the drawing is GetPrimeContainers' either way.
+        /// </summary>
+        public System.Collections.ArrayList GetPrimeContainers(bool flag)
+        {
+            return GetPrimeContainers();
+        }
+
         public int WindowCount()
         {
             return GetAllWindows().Count;
