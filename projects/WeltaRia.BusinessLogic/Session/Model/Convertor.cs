@@ -10,7 +10,8 @@ namespace WeltaRia.BusinessLogic
 {
     /// <summary>
     /// Turns a configured window group into the quote line the configurator hands back: the line
-    /// carries the group's text, and each of its mulled groups becomes one line item.
+    /// carries the group's text, and each of its mulled groups becomes one line item. A line's
+    /// saved group is read back the other way.
     /// </summary>
     public class Convertor
     {
@@ -24,6 +25,20 @@ namespace WeltaRia.BusinessLogic
         public bool NoClientStockUnits { get; private set; }
         public ConfiguratorAppObject ConfiguratorAppObject { get; private set; }
         public bool UseUXConfigurator { get; private set; }
+
+        /// <summary>
+        /// The line's saved window group, read back from its text on a new group of the brand's
+        /// data access (new IDs when the parameters reset them); the load's PK update messages go
+        /// to the parameters.
+        /// </summary>
+        public AWindowGroup ConvertLIMToWG(clsLineItemMaster lim, ConvertLIMToWGParams parameters)
+        {
+            var windowGroup = (AWindowGroup)((Data.IAppDataAccess)parameters.DataAccess).GetWindowGroupStandardObject();
+            parameters.PKUpdateMessages = windowGroup.LoadSerialization(lim.UnitConfiguration, parameters.CheckPKUpdate, parameters.ResetIDs, parameters.Preferences);
+            windowGroup.BaseNumber = lim.Number;
+            windowGroup.Quantity = (int)lim.Quantity;
+            return windowGroup;
+        }
 
         /// <summary>A new line in place of the shell line (its ID, number and room), with the mulled groups worked out again when asked.</summary>
         public clsLineItemMaster ConvertWGToLIMForNewLine(clsLineItemMaster shellLIM, AWindowGroup windowGroup, ConfigurationStatus status,

@@ -11,6 +11,12 @@ namespace WeltaRia.BusinessLogic
             QuestionSections = questionSections;
         }
 
+        /// <summary>A shown question the user answers: kept by the model question it stands for (none for a dimension).</summary>
+        public QuestionInformationForReselection(QuestionInformation question, List<QuestionSectionInformation> questionSections)
+            : this(question.Question, questionSections)
+        {
+        }
+
         public Question SelectedQuestion { get; private set; }
         public List<QuestionSectionInformation> QuestionSections { get; private set; }
     }
