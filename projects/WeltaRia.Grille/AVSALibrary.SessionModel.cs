@@ -3,9 +3,11 @@ using WeltaRia.BusinessLogic;
 namespace WeltaRia
 {
     /// <summary>
-    /// The hooks a PK library overrides when the session builds more lines or copies a unit into
-    /// mulling sites: the model lets no question differ between built lines and sets nothing
-    /// more up for a copy.
+    /// The hooks a PK library overrides when the session builds more lines, copies a unit into
+    /// mulling sites, takes a touch quote's takeoff after product selection or presets a
+    /// nomenclature's dimensions, or syncs one window set's answers
+    /// into another: the model lets no question differ between built lines and
+    /// changes nothing more.
     /// </summary>
     public abstract partial class AVSALibrary
     {
@@ -14,6 +16,22 @@ namespace WeltaRia
         }
 
         public virtual void MullCopyWindowsetSetup(MullCopyWindowsetParameters parameters)
+        {
+        }
+
+        public virtual void FromTakeoffAfterProductSelection(FromTakeoffAfterProductSelectionParameters parameters)
+        {
+        }
+
+        public virtual void ApplyNomenclatureDimensions(ApplyNomenclatureDimensionsParameters parameters)
+        {
+        }
+
+        public virtual void BeforeSyncWindowSetData(SyncWindowSetDataParameters Params)
+        {
+        }
+
+        public virtual void AfterSyncWindowSetData(SyncWindowSetDataParameters Params)
         {
         }
     }
