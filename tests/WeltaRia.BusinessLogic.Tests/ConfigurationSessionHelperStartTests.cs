@@ -30,8 +30,7 @@ namespace WeltaRia.BusinessLogic.Tests
             var configInfo = new ConfigurationSessionParameters(null, line, null, new clsQuotation(), false, false, null, null, null,
                 ManufacturerMeasurementTypes.English, 0.125f, false, false, null, false, 1, false, false, false, false, null, null, null, null,
                 null, null, null, false, null, false, null, null, null, false, null, null, false);
-            configInfo.WindowGroup = new WindowGroup { ParadigmPlusAppConfig = appConfig, LibraryObject = library };
-            configInfo.MainDataAccess = (IAppDataAccess)new NoDataAccess().GetTransparentProxy();
+            configInfo.MainDataAccess = (IAppDataAccess)new GroupDataAccess(appConfig, library).GetTransparentProxy();
 
             var windowGroup = ConfigurationSessionHelper.InitializeWindowGroup(ConfigurationSessionContexts.EditLine, configInfo, line, null,
                 out var tag, out var forceAssessment, out var forceFavorite, out var original, out var originalCopy);
@@ -43,16 +42,25 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.False(forceAssessment);
         }
 
-        /// <summary>A data access that answers every call with nothing.</summary>
-        private class NoDataAccess : RealProxy
+        /// <summary>A data access that hands a new window group and answers every other call with nothing.</summary>
+        private class GroupDataAccess : RealProxy
         {
-            public NoDataAccess() : base(typeof(IAppDataAccess)) { }
+            private readonly ParadigmPlusAppConfig _appConfig;
+            private readonly VSALibrary _library;
+
+            public GroupDataAccess(ParadigmPlusAppConfig appConfig, VSALibrary library) : base(typeof(IAppDataAccess))
+            {
+                _appConfig = appConfig;
+                _library = library;
+            }
 
             public override IMessage Invoke(IMessage msg)
             {
                 var call = (IMethodCallMessage)msg;
                 var type = ((MethodInfo)call.MethodBase).ReturnType;
-                return new ReturnMessage(type.IsValueType && type != typeof(void) ? Activator.CreateInstance(type) : null, null, 0, call.LogicalCallContext, call);
+                var value = call.MethodName == "GetWindowGroupStandardObject" ? new WindowGroup { ParadigmPlusAppConfig = _appConfig, LibraryObject = _library }
+                    : type.IsValueType && type != typeof(void) ? Activator.CreateInstance(type) : null;
+                return new ReturnMessage(value, null, 0, call.LogicalCallContext, call);
             }
         }
     }

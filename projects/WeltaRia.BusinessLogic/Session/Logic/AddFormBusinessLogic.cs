@@ -38,7 +38,7 @@ namespace WeltaRia.BusinessLogic
         }
 
         /// <summary>An empty group of the same kind on another brand's data access, for the same line of the same quote.</summary>
-        public static AWindowGroup GetNewWindowGroupFromExistingGroup(IAppDataAccess dataAccess, AWindowGroup existing)
+        public AWindowGroup GetNewWindowGroupFromExistingGroup(IAppDataAccess dataAccess, AWindowGroup existing)
         {
             var windowGroup = (AWindowGroup)Activator.CreateInstance(existing.GetType());
             windowGroup.DataAccess = dataAccess;

@@ -284,14 +284,15 @@ namespace WeltaRia.BusinessLogic
         }
 
         /// <summary>
-        /// The window group a line was configured as: a new group of the session's kind on the
-        /// line's brand, loaded from the line's text (checking it against the brand's latest PK when
-        /// asked; what that changed comes back as the message).
+        /// The window group a line was configured as, read back by the line converter on the line's
+        /// brand (checking it against the brand's latest PK when asked; what that changed comes back
+        /// as the message).
         /// </summary>
         public static AWindowGroup ConvertExistingLIMToWG(ConfigurationSessionParameters configInfo, clsLineItemMaster lim, bool checkPKUpdate, out string pkUpdateMessage)
         {
-            var windowGroup = AddFormBusinessLogic.GetNewWindowGroupFromExistingGroup(DataAccessForBrand(configInfo, lim.BrandID), configInfo.WindowGroup);
-            pkUpdateMessage = windowGroup.LoadSerialization(lim.UnitConfiguration, checkPKUpdate);
+            var parameters = new ConvertLIMToWGParams { DataAccess = DataAccessForBrand(configInfo, lim.BrandID), CheckPKUpdate = checkPKUpdate };
+            var windowGroup = new Convertor(configInfo.NoClientStockUnits, configInfo.ConfiguratorAppObject, false).ConvertLIMToWG(lim, parameters);
+            pkUpdateMessage = parameters.PKUpdateMessages;
             return windowGroup;
         }
 
@@ -304,7 +305,7 @@ namespace WeltaRia.BusinessLogic
                 return null;
             }
 
-            var assessment = AddFormBusinessLogic.GetNewWindowGroupFromExistingGroup(DataAccessForBrand(configInfo, nextLIM.TouchQuote.AssessmentBrandID), configInfo.WindowGroup);
+            var assessment = (AWindowGroup)DataAccessForBrand(configInfo, nextLIM.TouchQuote.AssessmentBrandID).GetWindowGroupStandardObject();
             assessment.LoadSerialization(nextLIM.TouchQuote.AssessmentUnitConfiguration, false);
             return assessment;
         }
@@ -336,7 +337,7 @@ namespace WeltaRia.BusinessLogic
             if (assessmentWindowGroup != null && (context == ConfigurationSessionContexts.BuildFromAssessment || context == ConfigurationSessionContexts.NewLine))
             {
                 forceAssessment = context == ConfigurationSessionContexts.NewLine;
-                var windowGroup = AddFormBusinessLogic.GetNewWindowGroupFromExistingGroup((IAppDataAccess)assessmentWindowGroup.DataAccess, configInfo.WindowGroup);
+                var windowGroup = (AWindowGroup)((IAppDataAccess)assessmentWindowGroup.DataAccess).GetWindowGroupStandardObject();
                 windowGroup.LoadSerialization(nextLIM.TouchQuote.AssessmentUnitConfiguration, false);
                 return windowGroup;
             }
