@@ -314,5 +314,37 @@ namespace WeltaRia.BusinessLogic
             ref Dictionary<AWindowset, VisualIndicator> windowsetIndicators)
         {
         }
+
+        /// <summary>
+        /// What the user may do to the group's units: none on a booked, rotated or standard line, or
+        /// when the group's mulling workflow is not one the caller allows; else add a unit or a copy
+        /// of one and edit one, copy part of a unit when a unit holds several windows, and remove
+        /// one when there is more than one.
+        /// </summary>
+        public static List<MullingActions> DetermineAllowedMullingActions(AWindowGroup windowGroup, bool wasBooked, bool addingStandard,
+            bool addingWindowSetStandard, bool rotated, bool longCheck = false, MullingWorkflows[] allowedMullingWorkflows = null, int tokenID = 0)
+        {
+            var actions = new List<MullingActions>();
+            if (wasBooked || addingStandard || addingWindowSetStandard || rotated ||
+                (allowedMullingWorkflows != null && !allowedMullingWorkflows.Contains(windowGroup.MullingWorkflow)))
+            {
+                return actions;
+            }
+
+            actions.Add(MullingActions.AddUnit);
+            actions.Add(MullingActions.AddCopyOfUnit);
+            if (windowGroup.WindowSets.Any(ws => ws.Windows.Count > 1))
+            {
+                actions.Add(MullingActions.AddCopyOfPartialUnit);
+            }
+
+            actions.Add(MullingActions.EditUnit);
+            if (windowGroup.WindowSets.Count > 1)
+            {
+                actions.Add(MullingActions.RemoveUnit);
+            }
+
+            return actions;
+        }
     }
 }
