@@ -346,5 +346,23 @@ namespace WeltaRia.BusinessLogic
 
             return actions;
         }
+
+        /// <summary>
+        /// The customer price of the configuration. The session's pricing holds no price, only
+        /// whether it is still to be determined, and no part prices a configuration for the
+        /// customer: it stays to be determined.
+        /// </summary>
+        public static CustomerPricingOutput CalculateCustomerPrice(ConfigurationSessionParameters configInfo, object state, ref TormeVex.Quotation.clsQuotation workerQuote,
+            IAppDataAccess dataAccess, WindowGroupCloneSnapshot windowGroupSnapshot)
+        {
+            return new CustomerPricingOutput { IsTBDPrice = true };
+        }
+
+        /// <summary>Hands the display the group's customer price (to be determined, as CalculateCustomerPrice gives it).</summary>
+        public static void ComputePricingForDisplayLogic(AWindowGroup windowGroup, ParadigmPlusAppConfig appConfig, ConfiguratorAppObject appObject,
+            bool forDisplay, ComputePricingForDisplayDisplayLogic displayFunction, object state)
+        {
+            displayFunction(new CustomerPricingOutput { IsTBDPrice = true }, state);
+        }
     }
 }

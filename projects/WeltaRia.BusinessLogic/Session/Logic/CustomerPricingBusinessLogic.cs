@@ -17,5 +17,15 @@ namespace WeltaRia.BusinessLogic
         {
             return BusinessLogicDEC.IsCustomerPricingEnabled(user, appConfig) && appConfig.ShowCustomerPriceDifferenceOnAnswers;
         }
+
+        /// <summary>
+        /// The price an answer would give. Neither the session's pricing nor an answer's holds a
+        /// price, so none is predicted: the pricing is not valid, as when predictive pricing is off.
+        /// </summary>
+        public static void CalculatePredictivePricing(object state, AnswerPredictionParameters parameters, ConfigurationSessionParameters configInfo,
+            NumericDisplayParameters numericDisplayParameters, ref TormeVex.Quotation.clsQuotation workerQuote, out AnswerPricing pricing)
+        {
+            pricing = new AnswerPricing { PricingValid = false };
+        }
     }
 }
