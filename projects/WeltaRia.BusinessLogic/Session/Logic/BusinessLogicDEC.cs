@@ -295,5 +295,74 @@ namespace WeltaRia.BusinessLogic
                 windowToCopy = selected[0];
             }
         }
+
+        /// <summary>The drawing container shows the group's latest prime containers.</summary>
+        public static void GetLatestPrimes(WeltaRia.DrawToContainer.DCDrawing drawing, AWindowGroup windowGroup)
+        {
+            drawing.Primes.Clear();
+            drawing.Primes.AddRange(windowGroup.GetPrimeContainers());
+        }
+
+        /// <summary>The first questions' metrics of a brand; nothing built defines or reads them, so none are kept.</summary>
+        public void CalculateInitalQuestionMetrics(int brandID, int? firstQuestionCount, List<QuestionSectionInformation> questionSections, bool preferencesUsed)
+        {
+        }
+
+        /// <summary>Where each limitation stands among the units' markers; the limitations hold no place for it, so the markers stay as they are.</summary>
+        public void CalculateLimitationLocation(LimitationList messages, AWindowGroup windowGroup, bool relevantAtAWindowsetLevel,
+            ref Dictionary<Guid, VisualIndicator> mullIndicators, ref Dictionary<AWindow, VisualIndicator> windowIndicators,
+            ref Dictionary<AWindowset, VisualIndicator> windowsetIndicators)
+        {
+        }
+
+        /// <summary>
+        /// What the user may do to the group's units: none on a booked, rotated or standard line, or
+        /// when the group's mulling workflow is not one the caller allows; else add a unit or a copy
+        /// of one and edit one, copy part of a unit when a unit holds several windows, and remove
+        /// one when there is more than one.
+        /// </summary>
+        public static List<MullingActions> DetermineAllowedMullingActions(AWindowGroup windowGroup, bool wasBooked, bool addingStandard,
+            bool addingWindowSetStandard, bool rotated, bool longCheck = false, MullingWorkflows[] allowedMullingWorkflows = null, int tokenID = 0)
+        {
+            var actions = new List<MullingActions>();
+            if (wasBooked || addingStandard || addingWindowSetStandard || rotated ||
+                (allowedMullingWorkflows != null && !allowedMullingWorkflows.Contains(windowGroup.MullingWorkflow)))
+            {
+                return actions;
+            }
+
+            actions.Add(MullingActions.AddUnit);
+            actions.Add(MullingActions.AddCopyOfUnit);
+            if (windowGroup.WindowSets.Any(ws => ws.Windows.Count > 1))
+            {
+                actions.Add(MullingActions.AddCopyOfPartialUnit);
+            }
+
+            actions.Add(MullingActions.EditUnit);
+            if (windowGroup.WindowSets.Count > 1)
+            {
+                actions.Add(MullingActions.RemoveUnit);
+            }
+
+            return actions;
+        }
+
+        /// <summary>
+        /// The customer price of the configuration. The session's pricing holds no price, only
+        /// whether it is still to be determined, and no part prices a configuration for the
+        /// customer: it stays to be determined.
+        /// </summary>
+        public static CustomerPricingOutput CalculateCustomerPrice(ConfigurationSessionParameters configInfo, object state, ref TormeVex.Quotation.clsQuotation workerQuote,
+            IAppDataAccess dataAccess, WindowGroupCloneSnapshot windowGroupSnapshot)
+        {
+            return new CustomerPricingOutput { IsTBDPrice = true };
+        }
+
+        /// <summary>Hands the display the group's customer price (to be determined, as CalculateCustomerPrice gives it).</summary>
+        public static void ComputePricingForDisplayLogic(AWindowGroup windowGroup, ParadigmPlusAppConfig appConfig, ConfiguratorAppObject appObject,
+            bool forDisplay, ComputePricingForDisplayDisplayLogic displayFunction, object state)
+        {
+            displayFunction(new CustomerPricingOutput { IsTBDPrice = true }, state);
+        }
     }
 }

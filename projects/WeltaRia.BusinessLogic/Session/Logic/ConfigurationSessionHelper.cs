@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using TormeVex;
+using WeltaRia.Data;
 using TormeVex.PerformanceData;
 using TormeVex.Quotation;
 
@@ -257,6 +258,97 @@ namespace WeltaRia.BusinessLogic
                     clear = true;
                 }
             }
+        }
+
+        /// <summary>
+        /// Clears the Q&amp;A script history the user may view. No part keeps such a history (the PK
+        /// library writes its script trace to the log), so there is nothing to clear.
+        /// </summary>
+        public static void ClearAllQAHistoryLogs(AWindowGroup windowGroup)
+        {
+        }
+
+        /// <summary>A brand's own logic for a chosen answer; no part holds any, so the output is left as it is.</summary>
+        public static void PerformCustomLogicForAnswerSelection(AnswerTag sourceAnswer, AWindowGroup windowGroup, QuestionInformation question,
+            ConfigurationSessionParameters configInfo, ref bool doOutput)
+        {
+        }
+
+        /// <summary>The quote takes the stored preferences of the session's brands, when it holds none yet.</summary>
+        public static void MakeQuotePreferencesAvailable(ConfigurationSessionParameters configInfo)
+        {
+            if (configInfo.Quote != null && configInfo.Quote.ConfiguratorPreferences == null)
+            {
+                configInfo.Quote.ConfiguratorPreferences = configInfo.MainDataAccess.GetPreferences(configInfo.AllDataAccess.All.Keys.ToList());
+            }
+        }
+
+        /// <summary>
+        /// The window group a line was configured as, read back by the line converter on the line's
+        /// brand (checking it against the brand's latest PK when asked; what that changed comes back
+        /// as the message).
+        /// </summary>
+        public static AWindowGroup ConvertExistingLIMToWG(ConfigurationSessionParameters configInfo, clsLineItemMaster lim, bool checkPKUpdate, out string pkUpdateMessage)
+        {
+            var parameters = new ConvertLIMToWGParams { DataAccess = DataAccessForBrand(configInfo, lim.BrandID), CheckPKUpdate = checkPKUpdate };
+            var windowGroup = new Convertor(configInfo.NoClientStockUnits, configInfo.ConfiguratorAppObject, false).ConvertLIMToWG(lim, parameters);
+            pkUpdateMessage = parameters.PKUpdateMessages;
+            return windowGroup;
+        }
+
+        /// <summary>The assessment a line was configured from, on its brand; none when the line keeps none.</summary>
+        public static AWindowGroup InitializeAssessment(ConfigurationSessionParameters configInfo, ConfigurationSessionContexts context,
+            clsLineItemMaster nextLIM, SubsessionContextInformation subconfiguratorContext)
+        {
+            if (nextLIM == null || nextLIM.TouchQuote == null || !nextLIM.TouchQuote.HasAssessmentUnitConfiguration())
+            {
+                return null;
+            }
+
+            var assessment = (AWindowGroup)DataAccessForBrand(configInfo, nextLIM.TouchQuote.AssessmentBrandID).GetWindowGroupStandardObject();
+            assessment.LoadSerialization(nextLIM.TouchQuote.AssessmentUnitConfiguration, false);
+            return assessment;
+        }
+
+        /// <summary>
+        /// The window group the session starts on: an edited line's group loaded from its text (with
+        /// an untouched copy as the original), a line built from its assessment the assessment's
+        /// group (the assessment is forced when a new line has one), else the new group the session
+        /// was handed. No favorite or clone is chosen here.
+        /// </summary>
+        public static AWindowGroup InitializeWindowGroup(ConfigurationSessionContexts context, ConfigurationSessionParameters configInfo, clsLineItemMaster nextLIM,
+            AWindowGroup assessmentWindowGroup, out AnswerTag cloneOrFavoriteTag, out bool forceAssessment, out bool forceFavorite,
+            out AWindowGroup originalEditWindowGroup, out AWindowGroup originalEditWindowGroupCopy)
+        {
+            cloneOrFavoriteTag = null;
+            forceFavorite = false;
+            forceAssessment = false;
+            originalEditWindowGroup = null;
+            originalEditWindowGroupCopy = null;
+            string pkUpdateMessage;
+
+            if (context == ConfigurationSessionContexts.EditLine && !string.IsNullOrEmpty(nextLIM.UnitConfiguration))
+            {
+                originalEditWindowGroup = ConvertExistingLIMToWG(configInfo, nextLIM, false, out pkUpdateMessage);
+                originalEditWindowGroupCopy = originalEditWindowGroup;
+                return ConvertExistingLIMToWG(configInfo, nextLIM, true, out pkUpdateMessage);
+            }
+
+            if (assessmentWindowGroup != null && (context == ConfigurationSessionContexts.BuildFromAssessment || context == ConfigurationSessionContexts.NewLine))
+            {
+                forceAssessment = context == ConfigurationSessionContexts.NewLine;
+                var windowGroup = (AWindowGroup)((IAppDataAccess)assessmentWindowGroup.DataAccess).GetWindowGroupStandardObject();
+                windowGroup.LoadSerialization(nextLIM.TouchQuote.AssessmentUnitConfiguration, false);
+                return windowGroup;
+            }
+
+            return configInfo.WindowGroup;
+        }
+
+        private static IAppDataAccess DataAccessForBrand(ConfigurationSessionParameters configInfo, int brandID)
+        {
+            IAppDataAccess dataAccess;
+            return configInfo.AllDataAccess != null && configInfo.AllDataAccess.All.TryGetValue(brandID, out dataAccess) ? dataAccess : configInfo.MainDataAccess;
         }
     }
 }
