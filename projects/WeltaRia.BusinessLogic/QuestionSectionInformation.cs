@@ -5,7 +5,7 @@ namespace WeltaRia.BusinessLogic
     /// <summary>
     /// A section of the configurator's questions.
     /// </summary>
-    public class QuestionSectionInformation
+    public partial class QuestionSectionInformation
     {
         public List<QuestionInformation> SubQuestions { get; set; }
 

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace WeltaRia
 {
     /// <summary>The limitations of a unit, window set or group.</summary>
-    public class LimitationList : List<Limitations>
+    public partial class LimitationList : List<Limitations>
     {
     }
 }

@@ -9,7 +9,7 @@ namespace WeltaRia.WebCommon
     /// SerializationReader. The optimized forms write integers in 7-bit groups and Guid.Empty as
     /// one byte; a string may be null; a list is written as its count (-1 for null) and items.
     /// </summary>
-    public class SerializationWriter : BinaryWriter
+    public partial class SerializationWriter : BinaryWriter
     {
         public SerializationWriter()
             : base(new MemoryStream())

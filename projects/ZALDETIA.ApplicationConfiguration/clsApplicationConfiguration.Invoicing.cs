@@ -8,6 +8,8 @@ namespace ZALDETIA.ApplicationConfiguration
         /// <summary>What the system calls cash deposits, and a tax exemption.</summary>
         public string CashDepositsDisplayNamePlural { get; private set; } = string.Empty;
         public string TaxExemptDisplayName { get; private set; } = string.Empty;
+        /// <summary>What the system calls one favorite (the configuration session's messages name it).</summary>
+        public string MyFavoritesNameSingular { get; private set; } = string.Empty;
 
         private void ProcessInvoicingSetting(string Name, string sValue, bool bValue)
         {
@@ -17,6 +19,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "InsuranceCharges": InsuranceCharges = bValue; break;
                 case "CashDepositsDisplayNamePlural": CashDepositsDisplayNamePlural = sValue; break;
                 case "TaxExemptDisplayName": TaxExemptDisplayName = sValue; break;
+                case "MyFavoritesNameSingular": MyFavoritesNameSingular = sValue; break;
             }
         }
     }

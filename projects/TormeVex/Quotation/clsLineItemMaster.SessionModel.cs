@@ -25,5 +25,11 @@ namespace TormeVex.Quotation
                     item.POLineItem.POLineItemID = Guid.NewGuid();
             }
         }
+
+        /// <summary>The session's copy of a finished line: as the server's form, the line's history kept.</summary>
+        public void ResetFieldsForCopy(bool newIDs, bool clearIntegration, bool clearOrderData, bool clearDrawings, bool keepPricing)
+        {
+            ResetFieldsForCopy(newIDs, clearIntegration, clearOrderData, clearDrawings, keepPricing, false);
+        }
     }
 }
