@@ -1,4 +1,4 @@
-Public Class WindowDimensionLogic
+Partial Public Class WindowDimensionLogic
     Inherits NonCS_DimensionLogic
 
     Public Overrides Sub BeforeWindowSetGrowSizeChanged(ByVal windowset As AWindowset)

@@ -232,7 +232,7 @@ Partial Public Class WindowDimensionLogic
         Dim FrameHeight As Dimension
         Dim FrameWidthAddOnToStandardForDimensionings,
             FrameHeightAddOnToStandardForDimensionings As Single
-        Call WindowDimensionLogic.GetFrameWidthHeightAddonToStandard(SourceWindow, FrameWidthAddOnToStandardForDimensionings, FrameHeightAddOnToStandardForDimensionings)
+        Call GetFrameWidthHeightAddonToStandard(SourceWindow, FrameWidthAddOnToStandardForDimensionings, FrameHeightAddOnToStandardForDimensionings)
 
         'BEGINFIX SOLNEVO-12707
         'ANGLE WINDOWS ANSWER LIST FOR CALL SIZES WERE DEACTIVATED SO, IF CALL WIDTH AND/OR CALL HEIGHT ARE -1 IT MEANS
@@ -285,7 +285,7 @@ Partial Public Class WindowDimensionLogic
         End If
 
         'TYPICAL WOOD OR VINYL HALF ROUND? (THINK EARLY STATOR AND/OR INDITOR) SOLNEVO-11370
-        Call WindowDimensionLogic.SetNominalSize(SourceWindow)
+        Call SetNominalSize(SourceWindow)
 
         If Not CallHeight Is Nothing AndAlso Not CallHeight.CurrentAnswer Is Nothing Then
             If CallHeight.CurrentAnswer.BackendName = "Standard Vinyl True RO Half Round1" Then
@@ -338,7 +338,7 @@ Partial Public Class WindowDimensionLogic
     Protected Overrides Sub SyncFrameSizeToCallSize(ByVal SourceWindow As AWindow)
         Dim FrameWidthAddOnToStandardForDimensionings,
             FrameHeightAddOnToStandardForDimensionings As Single
-        Call WindowDimensionLogic.GetFrameWidthHeightAddonToStandard(SourceWindow, FrameWidthAddOnToStandardForDimensionings, FrameHeightAddOnToStandardForDimensionings)
+        Call GetFrameWidthHeightAddonToStandard(SourceWindow, FrameWidthAddOnToStandardForDimensionings, FrameHeightAddOnToStandardForDimensionings)
         Dim ModifyWidth As Boolean = False
         Dim ModifyHeight As Boolean = False
         ' The property may be absent. It is read through CBool only after the Nothing check.

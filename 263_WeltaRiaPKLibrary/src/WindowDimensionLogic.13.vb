@@ -289,14 +289,14 @@ Partial Public Class WindowDimensionLogic
 
 
         If Me Is Nothing Then
-            bMeIsnothing = True
+            CommonConstants.bMeIsnothing = True
         End If
         If Not Me Is Nothing AndAlso Me.DataAccess Is Nothing Then
-            bDataAccessIsnothing = True
+            CommonConstants.bDataAccessIsnothing = True
         End If
 
         If SourceWindow Is Nothing Then
-            bSourceWindowIsnothing = True
+            CommonConstants.bSourceWindowIsnothing = True
         End If
 
         ' Looked up by ShortDescription. When DataAccess or SourceWindow is missing, an empty list

@@ -192,7 +192,7 @@ Partial Public Class WindowDimensionLogic
                             Select Case oMull.QuestionType
                                 ' Only select-from-list mulls are checked against their answers;
                                 ' any other question type keeps the mull.
-                                Case MullQuestionTypes.SelectFromList
+                                Case MullQuestionTypes.SELECTIONLIST
                                     bValid = False
                                     For Each oAnswer As MullAnswer In oMull.Answers
                                         'the value could be a rounded off value, so compare within a tolerance

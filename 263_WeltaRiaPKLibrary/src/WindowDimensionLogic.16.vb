@@ -445,7 +445,7 @@ Partial Public Class WindowDimensionLogic
         Else
             'one or more windows on top or bottom or have multiple rows
             '    get min and max values
-            GetWindowlistBounds(SourceWrap.Windows, minLeft, minTop, minRight, minBottom)
+            GetWindowlistBounds(New WindowList(SourceWrap.Windows), minLeft, minTop, minRight, minBottom)
 
             ' frame width
             Dim qFrameWidth As Question = SourceWrap.QuestionGroups.FindQuestion("Overall Frame Width")
@@ -511,7 +511,7 @@ Partial Public Class WindowDimensionLogic
 
         If needStandardCalcs Then
             '    get min and max values
-            GetWindowlistBounds(SourceWrap.Windows, overallOuterWidth, overallOuterHeight, overallOuterRight, overallOuterBottom)
+            GetWindowlistBounds(New WindowList(SourceWrap.Windows), overallOuterWidth, overallOuterHeight, overallOuterRight, overallOuterBottom)
 
             ' frame width
             Dim qFrameWidth As Question = SourceWrap.QuestionGroups.FindQuestion("Overall Frame Width")

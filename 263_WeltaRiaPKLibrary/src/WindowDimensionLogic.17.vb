@@ -450,7 +450,7 @@ Partial Public Class WindowDimensionLogic
         ' Any failure while building the segments leaves the blank GeneralShapeParametric,
         ' which is returned without recalculation.
         Try
-            casComponentSegments = CSSharedFunctions.GetConfigurationsCompSegs_ADPTempWorkaround(SourceWrap.Windows, True, False, True)
+            casComponentSegments = CSSharedFunctions.GetConfigurationsCompSegs_ADPTempWorkaround(New WindowList(SourceWrap.Windows), True, False, True)
         Catch ex As Exception
             Exit Try
         End Try

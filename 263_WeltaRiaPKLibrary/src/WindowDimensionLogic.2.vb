@@ -37,7 +37,7 @@ Partial Public Class WindowDimensionLogic
         ' are always recalculated. With no windowset they are always calculated.
         If SourceWindowset IsNot Nothing Then
             If SourceWindowset.ParentWrapping IsNot Nothing AndAlso _
-               CType(SourceWindowset.ParentWrapping, ArrayList).Count = 0 Then
+               SourceWindowset.ParentWrapping.Count = 0 Then
                 BypassWrapOperation = True
             End If
             If SourceWindowset.ParentWindowGroup Is Nothing _

@@ -472,7 +472,7 @@ Partial Public Class WindowDimensionLogic
                 End If
             End If
             ' This runs for every windowset, corner or not.
-            bFiltered = FilterRadiusDLODimensions(SourceWindowset)
+            FilterRadiusDLODimensions(SourceWindowset)
         End If
     End Sub
 

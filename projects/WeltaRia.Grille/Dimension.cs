@@ -8,7 +8,7 @@ using TormeVex.ProductGroups;
 
 namespace WeltaRia
 {
-    public class Dimension : Question
+    public partial class Dimension : Question
     {
 
 

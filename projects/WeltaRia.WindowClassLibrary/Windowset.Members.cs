@@ -86,7 +86,7 @@ namespace WeltaRia
         public bool HideAlignedWithMull { get; set; }
         public bool HideCommonFrameMull { get; set; }
         public bool AutoCalculateWindowStartY { get { return bAutoCalculateWindowStartY; } set { bAutoCalculateWindowStartY = value; } }
-        public string VisualIndicator { get; set; }
+        public override string VisualIndicator { get; set; }
         public DimensionList TipToTipDimensions { get; set; } = new DimensionList();
 
         /// <summary>Whether any tip-to-tip measurement is offered.</summary>

@@ -33,3 +33,16 @@ Partial Public Class SharedLibrary
     End Class
 
 End Class
+
+Partial Public Class SharedLibrary
+
+    ''' <summary>The main unit a sub-unit belongs to: its topmost parent window (a unit is its own).</summary>
+    Public Shared Function GetMainWindow(ByVal SourceWindow As AWindow) As AWindow
+        Dim oMain As AWindow = SourceWindow
+        While oMain IsNot Nothing AndAlso oMain.ParentWindow IsNot Nothing
+            oMain = oMain.ParentWindow
+        End While
+        Return oMain
+    End Function
+
+End Class
