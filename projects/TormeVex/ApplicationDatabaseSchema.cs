@@ -4,7 +4,7 @@ using System.Data.SqlClient;
 namespace TormeVex
 {
     /// <summary>What kind of database a connection reaches.</summary>
-    public static class ApplicationDatabaseSchema
+    public static partial class ApplicationDatabaseSchema
     {
         /// <summary>
         /// Whether the database is a Calnovio environment: one that holds the manufacturer's tables

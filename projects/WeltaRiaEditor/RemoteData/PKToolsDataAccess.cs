@@ -12,7 +12,7 @@ namespace PKToolsDataAccess
     /// from the data access's callers over the tables its own queries read (PriceModsIdentityID,
     /// PricingVariablesIdentityID, EntryDoorGroupDefinitions, CallSizeGridHeaders); values go in as parameters.
     /// </summary>
-    internal static class PKToolsDataAccess
+    internal static partial class PKToolsDataAccess
     {
         /// <summary>The table's highest ID, 0 when it has no rows.</summary>
         internal static int GetMaxID(SqlConnection conn, string tableName)
