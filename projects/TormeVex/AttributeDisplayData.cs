@@ -64,5 +64,29 @@ namespace TormeVex
 
         public List<TormeVex.AttributeDisplayRow> AttributeDisplayRows { get; set; }
 
+
+        /// <summary>
+        /// The preferences by name (without regard to case): those under a "Dimension" header
+        /// apart from the others; headerFilter, when given, keeps only the preferences it accepts.
+        /// </summary>
+        public static void GetPreferenceLookupDictionary(Preferences.clsPreferencesList preferences, out IDictionary<string, Preferences.clsPreferences> dimensionPreferences,
+            out IDictionary<string, Preferences.clsPreferences> nonDimensionPreferences, Predicate<Preferences.clsPreferences> headerFilter = null)
+        {
+            dimensionPreferences = new Dictionary<string, Preferences.clsPreferences>(StringComparer.OrdinalIgnoreCase);
+            nonDimensionPreferences = new Dictionary<string, Preferences.clsPreferences>(StringComparer.OrdinalIgnoreCase);
+            if (preferences == null)
+            {
+                return;
+            }
+            foreach (Preferences.clsPreferences preference in preferences)
+            {
+                if (preference.Name == null || (headerFilter != null && !headerFilter(preference)))
+                {
+                    continue;
+                }
+                bool dimension = preference.HeaderName != null && preference.HeaderName.IndexOf("Dimension", StringComparison.OrdinalIgnoreCase) >= 0;
+                (dimension ? dimensionPreferences : nonDimensionPreferences)[preference.Name] = preference;
+            }
+        }
     }
 }

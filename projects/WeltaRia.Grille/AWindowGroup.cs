@@ -56,7 +56,7 @@ namespace WeltaRia
         public CalculateStartYsVersions CalculateStartYsVersion { get; set; }
 
         public Guid ID { get; set; } = Guid.NewGuid();
-        public int Quantity { get; set; } = 1;
+        public float Quantity { get; set; } = 1;
         public bool GrowSize { get; set; }
         public bool StartYCalculationsPKManaged { get; set; }
         public TipToTipTypes TipToTipType { get; set; }

@@ -139,9 +139,9 @@ namespace WeltaRia
             Answers.ShowAllAnswers();
         }
 
-        public int VisibleAnswerCount
+        public int VisibleAnswerCount()
         {
-            get { return Answers.VisibleAnswerCount(); }
+            return Answers.VisibleAnswerCount();
         }
 
         /// <summary>Selects the answer of that backend name; false, and the answer unchanged, when there is none.</summary>
