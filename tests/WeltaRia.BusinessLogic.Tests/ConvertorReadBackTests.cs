@@ -61,7 +61,7 @@ namespace WeltaRia.BusinessLogic.Tests
 
             var group = new Convertor(false, null, true).ConvertLIMToWG(line, parameters);
 
-            Assert.Equal(new object[] { saved.WindowSets[0].ID, 30, 2, 7, "Tan" }, new object[] { group.WindowSets[0].ID, group.BaseNumber, group.Quantity,
+            Assert.Equal(new object[] { saved.WindowSets[0].ID, 30, 2f, 7, "Tan" }, new object[] { group.WindowSets[0].ID, group.BaseNumber, group.Quantity,
                 group.WindowSets[0].WSID, ((AWindow)group.WindowSets[0].Windows[0]).QuestionGroups[0].Questions[0].CurrentAnswer.DisplayName });
         }
     }

@@ -75,9 +75,9 @@ namespace WeltaRiaEditor.Data
                     -1,
                     AssemblyID,
                     PartID,
-                    RoutingCodeID,
-                    PartInstructionID,
                     InstructionID,
+                    PartInstructionID,
+                    RoutingCodeID,
                     true);
             }
         }
