@@ -67,10 +67,10 @@ namespace TormeVex
 
         /// <summary>
         /// The preferences by name (without regard to case): those under a "Dimension" header
-        /// apart from the others; headerFilter, when given, keeps only the preferences it accepts.
+        /// apart from the others; brandID, when given, keeps only that brand's preferences.
         /// </summary>
         public static void GetPreferenceLookupDictionary(Preferences.clsPreferencesList preferences, out IDictionary<string, Preferences.clsPreferences> dimensionPreferences,
-            out IDictionary<string, Preferences.clsPreferences> nonDimensionPreferences, Predicate<Preferences.clsPreferences> headerFilter = null)
+            out IDictionary<string, Preferences.clsPreferences> nonDimensionPreferences, int? brandID = null)
         {
             dimensionPreferences = new Dictionary<string, Preferences.clsPreferences>(StringComparer.OrdinalIgnoreCase);
             nonDimensionPreferences = new Dictionary<string, Preferences.clsPreferences>(StringComparer.OrdinalIgnoreCase);
@@ -80,7 +80,7 @@ namespace TormeVex
             }
             foreach (Preferences.clsPreferences preference in preferences)
             {
-                if (preference.Name == null || (headerFilter != null && !headerFilter(preference)))
+                if (preference.Name == null || (brandID.HasValue && preference.BrandID != brandID.Value))
                 {
                     continue;
                 }
