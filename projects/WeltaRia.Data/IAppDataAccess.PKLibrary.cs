@@ -16,5 +16,8 @@ namespace WeltaRia.Data
 
         /// <summary>The manufacturer's base lead time, in days.</summary>
         int GetBaseLeadTime();
+
+        /// <summary>The call sizes of the units of that short description.</summary>
+        WeltaRia.CallWidthToCallHeightList GetWindowCallSizeAnswers(string ShortDescription);
     }
 }

@@ -7,5 +7,8 @@ namespace WeltaRia
 
         /// <summary>The unit keeps its height when its windowset's sizes are synced (the user sized it).</summary>
         public virtual bool StickyHeight { get; set; }
+
+        /// <summary>The unit's mulls are always mirrored.</summary>
+        public virtual bool AllwaysMirror { get; set; }
     }
 }

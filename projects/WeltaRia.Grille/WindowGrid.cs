@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace WeltaRia
 {
     /// <summary>The units of a window set by their row and column.</summary>
-    public class WindowGrid
+    public partial class WindowGrid
     {
         private readonly Dictionary<string, AWindow> m_Windows = new Dictionary<string, AWindow>();
 

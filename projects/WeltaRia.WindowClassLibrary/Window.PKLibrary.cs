@@ -8,5 +8,12 @@ namespace WeltaRia
             get { return bStickyWidth; }
             set { bStickyWidth = value; }
         }
+
+        /// <summary>The unit's mulls are always mirrored ("allwaysmirror").</summary>
+        public override bool AllwaysMirror
+        {
+            get { return bAllwaysMirror; }
+            set { bAllwaysMirror = value; }
+        }
     }
 }

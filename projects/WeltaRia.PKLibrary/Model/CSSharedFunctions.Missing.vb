@@ -32,6 +32,11 @@ Partial Public Class CSSharedFunctions
         Return oWindow IsNot Nothing AndAlso oWindow.ParentWindowset IsNot Nothing AndAlso oWindow.ParentWindowset.Name.Contains("Rollforming")
     End Function
 
+    ''' <summary>An Ixvenex unit: its windowset's name says so, as the other product checks read it.</summary>
+    Public Shared Function CC_IsIxvenex(ByVal oWindow As Window) As Boolean
+        Return oWindow IsNot Nothing AndAlso oWindow.ParentWindowset IsNot Nothing AndAlso oWindow.ParentWindowset.Name.Contains("Ixvenex")
+    End Function
+
 End Class
 
 ''' <summary>The sub-unit names FindSubUnits is given by kind.</summary>
@@ -123,6 +128,19 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         End Get
     End Property
 
+
+    ''' <summary>Fills the shape from the units listed: one unit as GenerateFromWindow, several as the rectangle around them.</summary>
+    Public Sub GenerateFromWindowlist(ByVal SourceWindows As List(Of AWindow))
+        If SourceWindows Is Nothing OrElse SourceWindows.Count = 0 Then Return
+        GenerateFromWindow(SourceWindows(0))
+        If SourceWindows.Count = 1 Then Return
+        Dim Left As Single = SourceWindows.Min(Function(w) w.StartX)
+        Dim Bottom As Single = SourceWindows.Min(Function(w) w.StartY)
+        StartX = Left
+        StartY = Bottom
+        Width = SourceWindows.Max(Function(w) w.StartX + w.Width) - Left
+        Height = SourceWindows.Max(Function(w) w.StartY + w.Height) - Bottom
+    End Sub
 End Class
 
 ''' <summary>The cut angles of a radius segment and whether a straight cut is obtuse, which the BOM's cut angles read.</summary>

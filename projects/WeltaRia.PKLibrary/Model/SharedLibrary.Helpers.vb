@@ -45,4 +45,9 @@ Partial Public Class SharedLibrary
         Return oMain
     End Function
 
+    ''' <summary>The windowset stands with others in its window group, so its vertical mulls run through them.</summary>
+    Public Shared Function WindowsetsShareVMulls(ByVal SourceWindowset As AWindowset) As Boolean
+        Return SourceWindowset IsNot Nothing AndAlso SourceWindowset.ParentWindowGroup IsNot Nothing AndAlso SourceWindowset.ParentWindowGroup.WindowSets.Count > 1
+    End Function
+
 End Class
