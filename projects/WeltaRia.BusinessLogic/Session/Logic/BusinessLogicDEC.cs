@@ -259,7 +259,8 @@ namespace WeltaRia.BusinessLogic
             return true;
         }
 
-        private static IEnumerable<Question> Questions(AWindow window)
+        /// <summary>A window's questions, group by group (none when it has no groups).</summary>
+        internal static IEnumerable<Question> Questions(AWindow window)
         {
             return window.QuestionGroups == null ? Enumerable.Empty<Question>() : window.QuestionGroups.SelectMany(g => g.Questions);
         }

@@ -29,7 +29,7 @@ namespace WeltaRia.BusinessLogic
 
                 foreach (AWindow window in windowset.Windows)
                 {
-                    foreach (var question in WindowQuestions(window))
+                    foreach (var question in BusinessLogicDEC.Questions(window))
                     {
                         question.BuildQASnapshotList(windowGroup, windowset, window.VisualIndicator, ref snapshots, false, window, false);
                     }
@@ -54,7 +54,7 @@ namespace WeltaRia.BusinessLogic
             {
                 foreach (AWindow window in windowset.Windows)
                 {
-                    foreach (var question in WindowQuestions(window).Where(q => names.Contains(q.BackendName)))
+                    foreach (var question in BusinessLogicDEC.Questions(window).Where(q => names.Contains(q.BackendName)))
                     {
                         question.BuildQASnapshotList(windowGroup, windowset, window.VisualIndicator, ref snapshots, includeHidden, window, false);
                     }
@@ -97,11 +97,6 @@ namespace WeltaRia.BusinessLogic
             }
 
             return messages;
-        }
-
-        private static IEnumerable<Question> WindowQuestions(AWindow window)
-        {
-            return window.QuestionGroups == null ? Enumerable.Empty<Question>() : window.QuestionGroups.SelectMany(g => g.Questions.Cast<Question>());
         }
 
         private static List<QASnapshot> WithoutQuestionBeingAnswered(List<QASnapshot> snapshots, List<QASnapshot> questionSnapshot)
