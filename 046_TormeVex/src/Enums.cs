@@ -565,6 +565,7 @@ namespace TormeVex
         ModelDefined,
         CatalogConfigurator,
         Electrical,
+        DesignPak,
     }
 
     public enum ContactShippingRequiredField

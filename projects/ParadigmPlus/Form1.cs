@@ -38,6 +38,7 @@ namespace WeltaRia.ClientApplication
             m_oProgrammingPoints = ProgrammingPoints;
             oSQO = new SimpleQuoteOperations(AppObject);
             InitializeComponent();
+            AddCustomMenuOptions();
             // The customer's custom regions ask the client to act through the custom UI's global events.
             ABootstrapper oCustomUI = m_oProgrammingPoints.GetCustomUIFrameworkInstance();
             if (oCustomUI != null)

@@ -2,5 +2,7 @@ namespace TormeVex
 {
     public enum ABTestGroupReason
     {
+        Neither,
+        Copied,
     }
 }

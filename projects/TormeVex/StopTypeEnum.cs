@@ -14,5 +14,6 @@ namespace TormeVex
         ST_NO_STOP,
         DON_T_STOP,
         FinishingStop,
+        NoLongerAvailableAssociatedProductGroup,
     }
 }

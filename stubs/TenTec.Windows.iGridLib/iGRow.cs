@@ -23,6 +23,8 @@ namespace TenTec.Windows.iGridLib
 
         public object Tag { get; set; }
 
+        public bool Visible { get { return m_oRow.Visible; } set { m_oRow.Visible = value; } }
+
         private void ApplyCellStyle()
         {
             bool bEnabled = CellStyle.Enabled != iGBool.False;

@@ -125,6 +125,18 @@ namespace ParadigmPlus.Tests
         }
 
         [Fact]
+        public void ACustomerMenuEntryRunsBetweenTheProgrammingPointsHooksAndShowsTheQuotesItCreated()
+        {
+            MenuItem oEntry = m_oForm.Menu.MenuItems.Cast<MenuItem>().Single(m => m.Text == "&Customer").MenuItems[0];
+            Assert.Equal("Delayed Release", oEntry.Text);
+            oEntry.PerformClick();
+
+            ProjectControl oTree = (ProjectControl)m_oForm.Controls["projectControl1"];
+            Assert.Equal(LaunchRecorder.CreatedQuote, oTree.Nodes["Delayed release"].Nodes[0].Tag);
+            Assert.IsType<WeltaRia.SimpleQuoteOperations>(LaunchRecorder.QuoteOperations);
+        }
+
+        [Fact]
         public void ResetLockUnlocksAQuoteOnTheServerUnlessItIsPending()
         {
             Mock<ARemoteDataAccessSQL> oServer = new Mock<ARemoteDataAccessSQL>();

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Data.SQLite;
 using System.IO;
 using System.Net;
@@ -165,6 +166,32 @@ namespace ParadigmPlus.Tests
         {
             SuggestionQuote = parameters.Quote.QuotationID;
             return parameters.SuggestionInformation != null;
+        }
+
+        public static Guid CreatedQuote;
+        public static object QuoteOperations;
+
+        /// <summary>A customer menu entry that saves a quote, as the delayed release does, once the client hands on its quote operations.</summary>
+        public override List<CustomerCPMenuOption> GetCustomMenuOptions(GetCustomerCPMenuOptionsParameters parameters)
+        {
+            EventHandler oClick = (sender, e) =>
+            {
+                clsQuotation oQuote = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Delayed release", Status = QuoteStatus.Open };
+                parameters.AppObject.LocalDataAccess.AddSmartQuote(oQuote, parameters.AppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync);
+                CreatedQuote = oQuote.QuotationID;
+            };
+            return new List<CustomerCPMenuOption> { new CustomerCPMenuOption { Name = "Delayed Release", ClickEvent = oClick } };
+        }
+
+        public override bool BeforeCustomMenuOptionClickEvent(BeforeCustomMenuOptionClickEventInfo parameters)
+        {
+            QuoteOperations = parameters.SimpleQuoteOperations;
+            return parameters.CurrentQuotes.Count == 0;
+        }
+
+        public override void AfterCustomMenuOptionClickEvent(AfterCustomMenuOptionClickEventInfo parameters)
+        {
+            parameters.IDsOfQuotesCreated.Add(CreatedQuote);
         }
 
         public override void BeforeLaunchBraberen(BeforeLaunchBraberenInfo launchInfo)

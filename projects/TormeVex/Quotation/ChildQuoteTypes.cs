@@ -15,5 +15,7 @@ namespace TormeVex.Quotation
         Service,
         ServiceOrder,
         ServiceOrderWithOpenQuantities,
+        Rush,
+        None,
     }
 }

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex.Quotation
 {
-    public class ProjectGridDisplayQuoteInfo
+    public partial class ProjectGridDisplayQuoteInfo
     {
         public ProjectTreeFieldValues OtherDisplayValues { get; } = new ProjectTreeFieldValues();
 

@@ -36,5 +36,7 @@ namespace TormeVex.Quotation
         POSent,
         WorkingWithEngineering,
         Work = Working,
+        Ordered = WorkingWithEngineering + 1,
+        Saved,
     }
 }
