@@ -530,7 +530,7 @@ namespace WeltaRiaEditor.Data
             }
 
             if (ruleType == SimpleRuleTypes.DetailInUse ||
-                    ruleType == SimpleRuleTypes.DrawingAttributes)
+                    ruleType == SimpleRuleTypes.DrawingAttributes || ruleType == SimpleRuleTypes.DetailDrawing)
             {
                 loadedData.DetailDrawings = GetAllDetailDrawings(pplusConn);
             }
@@ -541,7 +541,8 @@ namespace WeltaRiaEditor.Data
             }
             // For DrawingAttributes this replaces the list loaded with false, which only
             // DrawingType uses.
-            if (ruleType == SimpleRuleTypes.DrawingAttributes)
+            if (ruleType == SimpleRuleTypes.DrawingAttributes || ruleType == SimpleRuleTypes.SwitchDrawingParametric ||
+                ruleType == SimpleRuleTypes.SetDrawingParameterValue)
             {
                 loadedData.DrawingParametrics = GetAllDrawingParametrics(pplusConn, true);
             }

@@ -26,7 +26,7 @@ namespace WeltaRiaEditor.Data
         {
             ActionInformation RuleAction = null;
 
-            if (RuleBeingLoaded.RuleType == SimpleRuleTypes.DG_3_D_PARAMETRIC)
+            if (RuleBeingLoaded.RuleType == SimpleRuleTypes.DetailDrawing)
             {
                 RuleAction = new DetailDrawingDrawingRuleAction();
 
@@ -61,7 +61,7 @@ namespace WeltaRiaEditor.Data
                 if (RuleDefReader.IsDBNull(RuleDefReader.GetOrdinal("IsWeb3D")) == false)
                     RealAction.IsWeb3D = RuleDefReader.GetBoolean(RuleDefReader.GetOrdinal("IsWeb3D"));
             }
-            else if (RuleBeingLoaded.RuleType == SimpleRuleTypes.DG_3_D_SET_PARAMETER_VALUE)
+            else if (RuleBeingLoaded.RuleType == SimpleRuleTypes.SetDrawingParameterValue)
             {
                 RuleAction = new SetParameterValueDrawingRuleAction();
 
@@ -101,7 +101,7 @@ namespace WeltaRiaEditor.Data
                         RealAction.ParameterLookupTable = SupportingRecords.RuleLookupTables.FindByID(RealAction.ParameterLookupTableID);
                 }
             }
-            else if (RuleBeingLoaded.RuleType == SimpleRuleTypes.DG_3_D_SET_PARAMETRIC)
+            else if (RuleBeingLoaded.RuleType == SimpleRuleTypes.SwitchDrawingParametric)
             {
                 RuleAction = new SetParametricDrawingRuleAction();
 
