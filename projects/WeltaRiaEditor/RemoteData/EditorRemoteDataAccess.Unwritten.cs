@@ -474,11 +474,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<Question> GetExtensibleMullQuestions()
-        {
-            throw new NotImplementedException();
-        }
-
         public clsQuickCode GetFullConfiguredQuickCode(Guid ID)
         {
             throw new NotImplementedException();
@@ -495,16 +490,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public List<FullWindowSet> GetFullWindowSets(bool includeTemplates)
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<Question> GetGrilleAppQuestions(bool multiChoiceOnly)
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<Question> GetGrillePatternQuestions(bool multiChoiceOnly)
         {
             throw new NotImplementedException();
         }
@@ -540,11 +525,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public ItemGroupExtractList GetItemGroupsFromTrackPoint(bool LoadItemMasterExtracts)
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<Question> GetLayoutQuestions(bool multiChoiceOnly)
         {
             throw new NotImplementedException();
         }
@@ -729,21 +709,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<Question> GetWindowDimensions()
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<QuestionGroup> GetWindowQuestionGroups()
-        {
-            throw new NotImplementedException();
-        }
-
-        public Dictionary<Guid, List<Question>> GetWindowQuestionsByGroupId(bool multiChoiceOnly)
-        {
-            throw new NotImplementedException();
-        }
-
         public byte[] GetWindowSetIcon(int WindowSetID)
         {
             throw new NotImplementedException();
@@ -759,32 +724,12 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<Question> GetWindowgroupDimensions()
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<Question> GetWindowsetDimensions()
-        {
-            throw new NotImplementedException();
-        }
-
         public WindowSetList GetWindowsetsInTreeOrder()
         {
             throw new NotImplementedException();
         }
 
         public WindowSetList GetWindowsetsInTreeOrderIncludeOrphanedAndRootLevelWS()
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<QuestionGroup> GetWrappingQuestionGroups()
-        {
-            throw new NotImplementedException();
-        }
-
-        public Dictionary<Guid, List<Question>> GetWrappingQuestionsByGroupId(bool multiChoiceOnly)
         {
             throw new NotImplementedException();
         }
