@@ -759,16 +759,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public FullQuestionGroupList LoadAllQuestionGroups(QuestionLevel Level, bool LoadAssignments)
-        {
-            throw new NotImplementedException();
-        }
-
-        public FullQuestionList LoadAllQuestions(QuestionLevel Level, bool LoadAssignments)
-        {
-            throw new NotImplementedException();
-        }
-
         public List<StandardSizeRecommendationAwardDefinition> LoadStandardSizeRecommendationAwards()
         {
             throw new NotImplementedException();
