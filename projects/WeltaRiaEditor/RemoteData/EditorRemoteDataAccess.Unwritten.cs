@@ -289,11 +289,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<string> GetAllCPDValues(bool ManufacturerIdentifier)
-        {
-            throw new NotImplementedException();
-        }
-
         public List<RoomAnswer> GetAllCategories()
         {
             throw new NotImplementedException();
@@ -674,11 +669,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public DataTable GetRuleLookupMullOptionColumn()
-        {
-            throw new NotImplementedException();
-        }
-
         public ProductTreeNode GetSingleTreeNode(int TreeID)
         {
             throw new NotImplementedException();
@@ -984,14 +974,5 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public bool UseDynamicNFRCRatings(out bool StandardPKVersionSupportsDynamicNFRCRatings)
-        {
-            throw new NotImplementedException();
-        }
-
-        public bool UseDynamicNFRCRatings(out bool StandardPKVersionSupportsDynamicNFRCRatings, out bool StandardPKVersionSupportsOriginalNFRCRatings, out bool HasNFRCData)
-        {
-            throw new NotImplementedException();
-        }
     }
 }

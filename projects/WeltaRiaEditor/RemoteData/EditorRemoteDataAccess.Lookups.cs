@@ -1,0 +1,67 @@
+using System.Collections.Generic;
+using System.Data;
+using System.Data.SqlClient;
+
+namespace WeltaRiaEditor.Data
+{
+    /// <summary>
+    /// The rule builder's mull option column and NFRC settings, over the pieces' own readers
+    /// (GetAllMullOptions) and PKToolsDataAccess.
+    /// </summary>
+    public partial class EditorRemoteDataAccess
+    {
+        /// <summary>
+        /// The mull options (GetAllMullOptions) as a table of BackendName, the value a condition
+        /// stores, and DisplayName.
+        /// </summary>
+        public DataTable GetRuleLookupMullOptionColumn()
+        {
+            var table = new DataTable("MullOptions");
+            table.Columns.Add("BackendName", typeof(string));
+            table.Columns.Add("DisplayName", typeof(string));
+            foreach (ExtensibleMull mull in GetAllMullOptions())
+            {
+                table.Rows.Add(string.IsNullOrEmpty(mull.BackendName) ? mull.DisplayName : mull.BackendName, mull.DisplayName);
+            }
+            return table;
+        }
+
+        public bool UseDynamicNFRCRatings(out bool StandardPKVersionSupportsDynamicNFRCRatings)
+        {
+            bool supportsOriginal, hasData;
+            return UseDynamicNFRCRatings(out StandardPKVersionSupportsDynamicNFRCRatings, out supportsOriginal, out hasData);
+        }
+
+        public bool UseDynamicNFRCRatings(out bool StandardPKVersionSupportsDynamicNFRCRatings, out bool StandardPKVersionSupportsOriginalNFRCRatings, out bool HasNFRCData)
+        {
+            using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
+            {
+                conn.Open();
+                return PKToolsDataAccess.PKToolsDataAccess.UseDynamicNFRCRatings(conn, out StandardPKVersionSupportsDynamicNFRCRatings, out HasNFRCData, out StandardPKVersionSupportsOriginalNFRCRatings);
+            }
+        }
+
+        /// <summary>
+        /// Every CPD manufacturer identifier or IA code, from its NFRCRatingsUnique table (the
+        /// tables GetCPDManufacturerIdentifierID and GetCPDIACodeID read).
+        /// </summary>
+        public List<string> GetAllCPDValues(bool ManufacturerIdentifier)
+        {
+            string column = ManufacturerIdentifier ? "CPDManufacturerIdentifier" : "CPDIACode";
+            var values = new List<string>();
+            using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
+            {
+                conn.Open();
+                using (SqlCommand cmd = new SqlCommand("SELECT " + column + " FROM NFRCRatingsUnique" + column + " ORDER BY " + column, conn))
+                using (SqlDataReader reader = cmd.ExecuteReader())
+                {
+                    while (reader.Read())
+                    {
+                        values.Add(reader[0].ToString());
+                    }
+                }
+            }
+            return values;
+        }
+    }
+}
