@@ -89,11 +89,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public LockResult AddLock(Lock lockToAcquire)
-        {
-            throw new NotImplementedException();
-        }
-
         public int AddPriceBook(string name)
         {
             throw new NotImplementedException();
@@ -250,16 +245,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public void DeleteTouchQuoteProducts(List<int> products)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void DeleteWindow(int windowID)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void DeleteWindowSet(int windowSetID)
         {
             throw new NotImplementedException();
         }
@@ -495,11 +480,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public GrilleQuestionGroup GetGrilleQuestionGroup()
-        {
-            throw new NotImplementedException();
-        }
-
-        public int GetGrilleQuestionGroupOrder()
         {
             throw new NotImplementedException();
         }
@@ -775,11 +755,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public void RemoveGroupsNotExistingInTrackPoint(ItemGroupExtractList TrackPointGroups)
-        {
-            throw new NotImplementedException();
-        }
-
-        public bool RemoveLock(Lock lockToRelease)
         {
             throw new NotImplementedException();
         }

@@ -1,0 +1,101 @@
+using System;
+using System.Data;
+using System.Data.SqlClient;
+
+namespace WeltaRiaEditor.Data
+{
+    /// <summary>
+    /// The record locks the editor takes before it edits (Lock.TryAcquireLock, ReleaseLock), over
+    /// the AddLock and DeleteLock procedures 173's data access calls for its own locks; a deleted
+    /// template's window and window set rows; the grille question group's order.
+    /// </summary>
+    public partial class EditorRemoteDataAccess
+    {
+        public LockResult AddLock(Lock lockToAcquire)
+        {
+            using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
+            {
+                conn.Open();
+                using (SqlCommand cmd = new SqlCommand("AddLock", conn))
+                {
+                    cmd.CommandType = CommandType.StoredProcedure;
+                    cmd.Parameters.Add(new SqlParameter("@Succeeded", false) { Direction = ParameterDirection.InputOutput });
+                    cmd.Parameters.Add(new SqlParameter("@ID", -1) { Direction = ParameterDirection.InputOutput });
+                    cmd.Parameters.Add(new SqlParameter("@RecordType", (int)lockToAcquire.Type) { Direction = ParameterDirection.InputOutput });
+                    cmd.Parameters.Add(new SqlParameter("@RecordIDs", lockToAcquire.LockToRecords.DelimitatedString()) { Direction = ParameterDirection.InputOutput });
+                    cmd.Parameters.Add(new SqlParameter("@UserID", lockToAcquire.UserID) { Direction = ParameterDirection.InputOutput });
+                    cmd.Parameters.Add(new SqlParameter("@UserName", lockToAcquire.UserName) { Direction = ParameterDirection.InputOutput, Size = 50 });
+                    cmd.Parameters.Add(new SqlParameter("@AcquiredDate", lockToAcquire.AcquiredDate) { Direction = ParameterDirection.InputOutput });
+                    if (lockToAcquire.RuleListID > 0)
+                    {
+                        cmd.Parameters.AddWithValue("@RuleListID", lockToAcquire.RuleListID);
+                    }
+                    cmd.ExecuteNonQuery();
+
+                    return new LockResult(Convert.ToBoolean(cmd.Parameters["@Succeeded"].Value), Convert.ToInt32(cmd.Parameters["@ID"].Value),
+                        (LockTypes)Convert.ToInt32(cmd.Parameters["@RecordType"].Value), (Guid)cmd.Parameters["@UserID"].Value,
+                        Convert.ToString(cmd.Parameters["@UserName"].Value), Convert.ToDateTime(cmd.Parameters["@AcquiredDate"].Value))
+                    {
+                        UserSpecific = lockToAcquire.UserSpecific
+                    };
+                }
+            }
+        }
+
+        public bool RemoveLock(Lock lockToRelease)
+        {
+            using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
+            {
+                conn.Open();
+                using (SqlCommand cmd = new SqlCommand("DeleteLock", conn))
+                {
+                    cmd.CommandType = CommandType.StoredProcedure;
+                    cmd.Parameters.AddWithValue("@ID", lockToRelease.ID);
+                    return cmd.ExecuteNonQuery() > 0;
+                }
+            }
+        }
+
+        public void DeleteWindow(int windowID)
+        {
+            using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
+            {
+                conn.Open();
+                using (SqlCommand cmd = new SqlCommand("DELETE FROM Windows WHERE WindowID = @ID", conn))
+                {
+                    cmd.Parameters.AddWithValue("@ID", windowID);
+                    cmd.ExecuteNonQuery();
+                }
+            }
+        }
+
+        /// <summary>The window set's row and its mull assignments (DeleteMullValueToWindowSet).</summary>
+        public void DeleteWindowSet(int windowSetID)
+        {
+            using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
+            {
+                conn.Open();
+                DeleteMullValueToWindowSet(windowSetID, conn);
+                using (SqlCommand cmd = new SqlCommand("DELETE FROM WindowSets WHERE WindowSetID = @ID", conn))
+                {
+                    cmd.Parameters.AddWithValue("@ID", windowSetID);
+                    cmd.ExecuteNonQuery();
+                }
+            }
+        }
+
+        /// <summary>The order of the grille question group (the first by GQGOrder, as the grille queries join it); 0 without one.</summary>
+        public int GetGrilleQuestionGroupOrder()
+        {
+            using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
+            {
+                conn.Open();
+                using (SqlCommand cmd = new SqlCommand("SELECT TOP 1 GQGOrder FROM GrilleQuestionGroup ORDER BY GQGOrder", conn))
+                {
+                    object order = cmd.ExecuteScalar();
+                    return order == null || order == DBNull.Value ? 0 : Convert.ToInt32(order);
+                }
+            }
+        }
+    }
+}
