@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
@@ -63,5 +64,37 @@ namespace WeltaRiaEditor.Data
             }
             return values;
         }
+        /// <summary>
+        /// The NFRC configuration's XML, kept as the ConfiguratorSettings value named
+        /// NFRCConfiguration (LoadConfiguratorSettingsValue); none gives the default configuration.
+        /// </summary>
+        public NFRCConfiguration GetNFRCConfiguration()
+        {
+            return new NFRCConfiguration(LoadConfiguratorSettingsValue(NFRCConfigurationSetting));
+        }
+
+        /// <summary>
+        /// As SaveConfiguratorSettingsValue writes a setting, with the whole XML (that method cuts
+        /// values to 255 characters).
+        /// </summary>
+        public void SaveNFRCConfiguration(string NewConfigurationData)
+        {
+            using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
+            {
+                conn.Open();
+                using (SqlCommand cmd = new SqlCommand("UPDATE ConfiguratorSettings SET Value = @Value WHERE Name = @Name", conn))
+                {
+                    cmd.Parameters.Add("@Value", SqlDbType.NVarChar, -1).Value = (object)NewConfigurationData ?? DBNull.Value;
+                    cmd.Parameters.Add("@Name", SqlDbType.NVarChar).Value = NFRCConfigurationSetting;
+                    if (cmd.ExecuteNonQuery() <= 0)
+                    {
+                        cmd.CommandText = "INSERT INTO ConfiguratorSettings (Name, Value) VALUES (@Name, @Value)";
+                        cmd.ExecuteNonQuery();
+                    }
+                }
+            }
+        }
+
+        private const string NFRCConfigurationSetting = "NFRCConfiguration";
     }
 }

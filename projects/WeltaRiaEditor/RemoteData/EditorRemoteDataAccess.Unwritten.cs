@@ -564,11 +564,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public NFRCConfiguration GetNFRCConfiguration()
-        {
-            throw new NotImplementedException();
-        }
-
         public DataTable GetNFRCRatingsForProductLine(string ProductLine, bool UseDynamicNFRCRatingsTable, bool IncludeDeletedRows)
         {
             throw new NotImplementedException();
@@ -830,11 +825,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public void SaveMullValuesForMullOption(int mullOptionID, List<Guid> mullValueIDs)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void SaveNFRCConfiguration(string NewConfigurationData)
         {
             throw new NotImplementedException();
         }
