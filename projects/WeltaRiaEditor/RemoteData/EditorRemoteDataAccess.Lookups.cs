@@ -6,8 +6,9 @@ using System.Data.SqlClient;
 namespace WeltaRiaEditor.Data
 {
     /// <summary>
-    /// The rule builder's mull option column and NFRC settings, over the pieces' own readers
-    /// (GetAllMullOptions) and PKToolsDataAccess.
+    /// The rule builder's mull option column, NFRC settings and lookup table notes, over the
+    /// pieces' own readers (GetAllMullOptions, GetNotesForLookupTable, the configurator settings)
+    /// and PKToolsDataAccess.
     /// </summary>
     public partial class EditorRemoteDataAccess
     {
@@ -91,6 +92,47 @@ namespace WeltaRiaEditor.Data
                         cmd.CommandText = "INSERT INTO ConfiguratorSettings (Name, Value) VALUES (@Name, @Value)";
                         cmd.ExecuteNonQuery();
                     }
+                }
+            }
+        }
+
+        /// <summary>
+        /// Writes a lookup table's notes where GetNotesForLookupTable reads them for its use type.
+        /// </summary>
+        public void SaveNotesForLookupTable(RuleLookupUseTypes useType, int lookupId, string notes)
+        {
+            if (useType == RuleLookupUseTypes.NoUse)
+                return;
+            string sqlQuery;
+            switch (useType)
+            {
+                case RuleLookupUseTypes.DrawingParameter:
+                    sqlQuery = "update g set g.TableNotes = @Notes from AttributesGroup g inner join DrawingParameterLookupTables t on t.GroupID = g.GroupID where t.ID = @LookupTableID";
+                    break;
+                case RuleLookupUseTypes.PartPricing:
+                    sqlQuery = "update PricingLookupsIdentityID set TableNotes = @Notes where ID = @LookupTableID";
+                    break;
+                case RuleLookupUseTypes.BOM:
+                    sqlQuery = "update BOM_LookupTables set TableNotes = @Notes where blt_ID = @LookupTableID";
+                    break;
+                case RuleLookupUseTypes.SimpleStandardPart:
+                case RuleLookupUseTypes.CompoundStandardPart:
+                case RuleLookupUseTypes.WindowOrDoor:
+                case RuleLookupUseTypes.CustomWindowSizeCategory:
+                case RuleLookupUseTypes.CloseOutPrice:
+                    sqlQuery = "update RuleLookupTables set TableNotes = @Notes where ID = @LookupTableID";
+                    break;
+                default:
+                    throw new NotImplementedException();
+            }
+            using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
+            {
+                conn.Open();
+                using (SqlCommand cmd = new SqlCommand(sqlQuery, conn))
+                {
+                    cmd.Parameters.Add("@Notes", SqlDbType.NVarChar, -1).Value = (object)notes ?? DBNull.Value;
+                    cmd.Parameters.AddWithValue("@LookupTableID", lookupId);
+                    cmd.ExecuteNonQuery();
                 }
             }
         }

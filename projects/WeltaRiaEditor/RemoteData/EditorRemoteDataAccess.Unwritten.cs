@@ -844,11 +844,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public void SaveNotesForLookupTable(RuleLookupUseTypes useType, int lookupId, string notes)
-        {
-            throw new NotImplementedException();
-        }
-
         public void SavePresetDiscountEffectiveDates(Guid presetDiscountID, PresetDiscountEffectiveDateList oPresetDiscountEffectiveDates)
         {
             throw new NotImplementedException();
