@@ -199,11 +199,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public void DeleteMullValuesForMullOption(int mullOptionID, List<Guid> mullValueIDs)
-        {
-            throw new NotImplementedException();
-        }
-
         public bool DeleteNFRCGroup(NFRCGroup2 NFRCGroup)
         {
             throw new NotImplementedException();
@@ -554,16 +549,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<MullValues> GetMullValuesByMullOption(int mullOptionID)
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<MullValues> GetMullValuesByOrientation(MullOrientations mullOrientation)
-        {
-            throw new NotImplementedException();
-        }
-
         public DataTable GetNFRCRatingsForProductLine(string ProductLine, bool UseDynamicNFRCRatingsTable, bool IncludeDeletedRows)
         {
             throw new NotImplementedException();
@@ -820,11 +805,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public void SaveMullOptionsForMullValue(Guid mullValueID, List<int> mullOptionIDs)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void SaveMullValuesForMullOption(int mullOptionID, List<Guid> mullValueIDs)
         {
             throw new NotImplementedException();
         }
