@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
 
@@ -7,7 +8,7 @@ namespace WeltaRiaEditor.Data
     /// <summary>
     /// The record locks the editor takes before it edits (Lock.TryAcquireLock, ReleaseLock), over
     /// the AddLock and DeleteLock procedures 173's data access calls for its own locks; a deleted
-    /// template's window and window set rows; the grille question group's order.
+    /// template's window and window set rows; the grille question group's order; the step sets.
     /// </summary>
     public partial class EditorRemoteDataAccess
     {
@@ -96,6 +97,16 @@ namespace WeltaRiaEditor.Data
                     return order == null || order == DBNull.Value ? 0 : Convert.ToInt32(order);
                 }
             }
+        }
+        /// <summary>The step sets by display name (the StepSets rows GetStepSetNames reads), without their steps.</summary>
+        public List<AvailableStepSetInformation> GetAvailableStepSets()
+        {
+            var stepSets = new List<AvailableStepSetInformation>();
+            foreach (KeyValuePair<string, int> stepSet in GetStepSetNames())
+            {
+                stepSets.Add(new AvailableStepSetInformation(stepSet.Value, stepSet.Key));
+            }
+            return stepSets;
         }
     }
 }

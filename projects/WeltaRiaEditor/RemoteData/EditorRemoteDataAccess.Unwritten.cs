@@ -389,11 +389,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<AvailableStepSetInformation> GetAvailableStepSets()
-        {
-            throw new NotImplementedException();
-        }
-
         public int GetBaseLooksCount()
         {
             throw new NotImplementedException();
