@@ -239,11 +239,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public void DeleteTouchQuoteProducts(List<int> products)
-        {
-            throw new NotImplementedException();
-        }
-
         public void DeleteWindowStandards(int windowID)
         {
             throw new NotImplementedException();
@@ -360,11 +355,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public List<string> GetAllSecuritySettings()
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<TouchQuoteProduct> GetAllTouchQuoteProducts()
         {
             throw new NotImplementedException();
         }
@@ -649,11 +639,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public TouchQuoteProduct GetTouchQuoteProduct(int id)
-        {
-            throw new NotImplementedException();
-        }
-
         public byte[] GetWindowSetIcon(int WindowSetID)
         {
             throw new NotImplementedException();
@@ -690,11 +675,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public Task<ImportNomenclatureDataIntoDbOperationResult> ImportNomenclatureDataIntoDbAsync( string paradigmPlusConnectionString, IEnumerable<ProcessCSVFileOperationResult> inputs, IProgress<string>? progressReporter = null)
-        {
-            throw new NotImplementedException();
-        }
-
-        public bool IsDuplicateTouchquoteProduct(int id, string backendName)
         {
             throw new NotImplementedException();
         }
@@ -875,11 +855,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public int SaveStepSet(string displayName, int? id)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void SaveTouchQuoteProducts(List<TouchQuoteProduct> products)
         {
             throw new NotImplementedException();
         }
