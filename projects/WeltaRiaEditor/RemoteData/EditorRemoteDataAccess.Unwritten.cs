@@ -214,11 +214,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public void DeleteProductFilter(int productFilterID)
-        {
-            throw new NotImplementedException();
-        }
-
         public void DeleteProductList(int productListId)
         {
             throw new NotImplementedException();
@@ -559,11 +554,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<ProductFilter> GetProductFilters()
-        {
-            throw new NotImplementedException();
-        }
-
         public List<Tuple<int, string>> GetProductListKeywords()
         {
             throw new NotImplementedException();
@@ -800,11 +790,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public void SavePresetDiscountEffectiveDates(Guid presetDiscountID, PresetDiscountEffectiveDateList oPresetDiscountEffectiveDates)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void SaveProductFilter(ProductFilter record)
         {
             throw new NotImplementedException();
         }
