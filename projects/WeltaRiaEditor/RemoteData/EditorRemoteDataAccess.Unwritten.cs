@@ -354,11 +354,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public ProductTreeNodeList GetAllTreeNodes()
-        {
-            throw new NotImplementedException();
-        }
-
         public WindowSetList GetAllWindowSets(bool IgnoreInactiveTemplates)
         {
             throw new NotImplementedException();
@@ -604,11 +599,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public ProductTreeNode GetSingleTreeNode(int TreeID)
-        {
-            throw new NotImplementedException();
-        }
-
         public WindowSetInTree GetSingleWindowSetForTree(int WSID)
         {
             throw new NotImplementedException();
@@ -820,11 +810,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public void SaveQuickCodeRecordForTree(QuickCodeInTreeList QCInTreeList)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void SaveSingleTreeNode(ProductTreeNode Node)
         {
             throw new NotImplementedException();
         }
