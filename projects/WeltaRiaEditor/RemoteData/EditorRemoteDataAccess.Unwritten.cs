@@ -539,11 +539,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public PresetDiscountEffectiveDateList GetPresetDiscountEffectiveDates(Guid presetDiscountID)
-        {
-            throw new NotImplementedException();
-        }
-
         public PresetDiscountList GetPresetDiscounts()
         {
             throw new NotImplementedException();
@@ -704,11 +699,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public void SaveDiscountEffectiveDates(Guid discountID, DiscountEffectiveDateList oDiscountEffectiveDates)
-        {
-            throw new NotImplementedException();
-        }
-
         public void SaveFullWindowSet(FullWindowSet WSet)
         {
             throw new NotImplementedException();
@@ -775,11 +765,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public void SaveNotesForAttributeGroup(PricingType tableType, int groupID, string updatedTableNotes)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void SavePresetDiscountEffectiveDates(Guid presetDiscountID, PresetDiscountEffectiveDateList oPresetDiscountEffectiveDates)
         {
             throw new NotImplementedException();
         }
