@@ -89,11 +89,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public LockResult AddLock(Lock lockToAcquire)
-        {
-            throw new NotImplementedException();
-        }
-
         public int AddPriceBook(string name)
         {
             throw new NotImplementedException();
@@ -204,11 +199,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public void DeleteMullValuesForMullOption(int mullOptionID, List<Guid> mullValueIDs)
-        {
-            throw new NotImplementedException();
-        }
-
         public bool DeleteNFRCGroup(NFRCGroup2 NFRCGroup)
         {
             throw new NotImplementedException();
@@ -220,11 +210,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public void DeletePriceBook(int id)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void DeleteProductFilter(int productFilterID)
         {
             throw new NotImplementedException();
         }
@@ -245,21 +230,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public bool DeleteStepSet(int id)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void DeleteTouchQuoteProducts(List<int> products)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void DeleteWindow(int windowID)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void DeleteWindowSet(int windowSetID)
         {
             throw new NotImplementedException();
         }
@@ -285,11 +255,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public void EditGrilleQuestionGroup(GrilleQuestionGroup grilleQuestionGroup)
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<string> GetAllCPDValues(bool ManufacturerIdentifier)
         {
             throw new NotImplementedException();
         }
@@ -389,16 +354,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<TouchQuoteProduct> GetAllTouchQuoteProducts()
-        {
-            throw new NotImplementedException();
-        }
-
-        public ProductTreeNodeList GetAllTreeNodes()
-        {
-            throw new NotImplementedException();
-        }
-
         public WindowSetList GetAllWindowSets(bool IgnoreInactiveTemplates)
         {
             throw new NotImplementedException();
@@ -410,11 +365,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public List<AvailableStepQuestion> GetAvailableStepQuestions()
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<AvailableStepSetInformation> GetAvailableStepSets()
         {
             throw new NotImplementedException();
         }
@@ -474,11 +424,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<Question> GetExtensibleMullQuestions()
-        {
-            throw new NotImplementedException();
-        }
-
         public clsQuickCode GetFullConfiguredQuickCode(Guid ID)
         {
             throw new NotImplementedException();
@@ -499,27 +444,12 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<Question> GetGrilleAppQuestions(bool multiChoiceOnly)
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<Question> GetGrillePatternQuestions(bool multiChoiceOnly)
-        {
-            throw new NotImplementedException();
-        }
-
         public List<GrilleQuestionClass> GetGrilleQuestion()
         {
             throw new NotImplementedException();
         }
 
         public GrilleQuestionGroup GetGrilleQuestionGroup()
-        {
-            throw new NotImplementedException();
-        }
-
-        public int GetGrilleQuestionGroupOrder()
         {
             throw new NotImplementedException();
         }
@@ -540,11 +470,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public ItemGroupExtractList GetItemGroupsFromTrackPoint(bool LoadItemMasterExtracts)
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<Question> GetLayoutQuestions(bool multiChoiceOnly)
         {
             throw new NotImplementedException();
         }
@@ -599,21 +524,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<MullValues> GetMullValuesByMullOption(int mullOptionID)
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<MullValues> GetMullValuesByOrientation(MullOrientations mullOrientation)
-        {
-            throw new NotImplementedException();
-        }
-
-        public NFRCConfiguration GetNFRCConfiguration()
-        {
-            throw new NotImplementedException();
-        }
-
         public DataTable GetNFRCRatingsForProductLine(string ProductLine, bool UseDynamicNFRCRatingsTable, bool IncludeDeletedRows)
         {
             throw new NotImplementedException();
@@ -629,17 +539,7 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public PresetDiscountEffectiveDateList GetPresetDiscountEffectiveDates(Guid presetDiscountID)
-        {
-            throw new NotImplementedException();
-        }
-
         public PresetDiscountList GetPresetDiscounts()
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<ProductFilter> GetProductFilters()
         {
             throw new NotImplementedException();
         }
@@ -694,16 +594,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public DataTable GetRuleLookupMullOptionColumn()
-        {
-            throw new NotImplementedException();
-        }
-
-        public ProductTreeNode GetSingleTreeNode(int TreeID)
-        {
-            throw new NotImplementedException();
-        }
-
         public WindowSetInTree GetSingleWindowSetForTree(int WSID)
         {
             throw new NotImplementedException();
@@ -724,26 +614,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public TouchQuoteProduct GetTouchQuoteProduct(int id)
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<Question> GetWindowDimensions()
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<QuestionGroup> GetWindowQuestionGroups()
-        {
-            throw new NotImplementedException();
-        }
-
-        public Dictionary<Guid, List<Question>> GetWindowQuestionsByGroupId(bool multiChoiceOnly)
-        {
-            throw new NotImplementedException();
-        }
-
         public byte[] GetWindowSetIcon(int WindowSetID)
         {
             throw new NotImplementedException();
@@ -759,32 +629,12 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<Question> GetWindowgroupDimensions()
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<Question> GetWindowsetDimensions()
-        {
-            throw new NotImplementedException();
-        }
-
         public WindowSetList GetWindowsetsInTreeOrder()
         {
             throw new NotImplementedException();
         }
 
         public WindowSetList GetWindowsetsInTreeOrderIncludeOrphanedAndRootLevelWS()
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<QuestionGroup> GetWrappingQuestionGroups()
-        {
-            throw new NotImplementedException();
-        }
-
-        public Dictionary<Guid, List<Question>> GetWrappingQuestionsByGroupId(bool multiChoiceOnly)
         {
             throw new NotImplementedException();
         }
@@ -804,22 +654,7 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public bool IsDuplicateTouchquoteProduct(int id, string backendName)
-        {
-            throw new NotImplementedException();
-        }
-
         public bool IsUniqueDoorModelName(string backendName, int id)
-        {
-            throw new NotImplementedException();
-        }
-
-        public FullQuestionGroupList LoadAllQuestionGroups(QuestionLevel Level, bool LoadAssignments)
-        {
-            throw new NotImplementedException();
-        }
-
-        public FullQuestionList LoadAllQuestions(QuestionLevel Level, bool LoadAssignments)
         {
             throw new NotImplementedException();
         }
@@ -854,22 +689,12 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public bool RemoveLock(Lock lockToRelease)
-        {
-            throw new NotImplementedException();
-        }
-
         public bool RemoveSoftLock()
         {
             throw new NotImplementedException();
         }
 
         public bool SaveClientDiscount(ClientDiscountDetail newDiscountData, ClientDiscountDetail orignalDiscountData)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void SaveDiscountEffectiveDates(Guid discountID, DiscountEffectiveDateList oDiscountEffectiveDates)
         {
             throw new NotImplementedException();
         }
@@ -929,16 +754,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public void SaveMullValuesForMullOption(int mullOptionID, List<Guid> mullValueIDs)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void SaveNFRCConfiguration(string NewConfigurationData)
-        {
-            throw new NotImplementedException();
-        }
-
         public bool SaveNFRCGroup(NFRCGroup2 NFRCGroup)
         {
             throw new NotImplementedException();
@@ -950,21 +765,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public void SaveNotesForAttributeGroup(PricingType tableType, int groupID, string updatedTableNotes)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void SaveNotesForLookupTable(RuleLookupUseTypes useType, int lookupId, string notes)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void SavePresetDiscountEffectiveDates(Guid presetDiscountID, PresetDiscountEffectiveDateList oPresetDiscountEffectiveDates)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void SaveProductFilter(ProductFilter record)
         {
             throw new NotImplementedException();
         }
@@ -999,11 +799,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public void SaveSingleTreeNode(ProductTreeNode Node)
-        {
-            throw new NotImplementedException();
-        }
-
         public bool SaveStandardSizeRecommendationAward(StandardSizeRecommendationAwardDefinition award)
         {
             throw new NotImplementedException();
@@ -1015,11 +810,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public int SaveStepSet(string displayName, int? id)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void SaveTouchQuoteProducts(List<TouchQuoteProduct> products)
         {
             throw new NotImplementedException();
         }
@@ -1049,14 +839,5 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public bool UseDynamicNFRCRatings(out bool StandardPKVersionSupportsDynamicNFRCRatings)
-        {
-            throw new NotImplementedException();
-        }
-
-        public bool UseDynamicNFRCRatings(out bool StandardPKVersionSupportsDynamicNFRCRatings, out bool StandardPKVersionSupportsOriginalNFRCRatings, out bool HasNFRCData)
-        {
-            throw new NotImplementedException();
-        }
     }
 }
