@@ -1184,6 +1184,8 @@ namespace WeltaRiaEditor
         UnableToLoadSecurityXML,
         True,
         False,
+        Validated = True,
+        Denied = False,
     }
     
     /// <summary>

@@ -10,7 +10,7 @@ namespace WeltaRiaEditor.Data
     /// project and source it would generate are in no part, so these two bodies are the plainest
     /// that compile (README).
     /// </summary>
-    public class SourceCodeHelper
+    public partial class SourceCodeHelper
     {
         public string GenerateDefaultProject(PKDLLTypes PKDLLType, int ID, ref List<GrillePatternRecord> matchingGrillePatterns)
         {
