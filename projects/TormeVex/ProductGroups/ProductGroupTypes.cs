@@ -6,5 +6,8 @@ namespace TormeVex.ProductGroups
         Normal = 0,
         DateRange,
         BuiltProduct,
+        ProductGroup = Normal,
+        Pricing = DateRange,
+        AssetPriceIncreases = BuiltProduct + 1,
     }
 }
