@@ -240,7 +240,8 @@ namespace ZALDETIA.SchedulerNET
         Inventory = 2,
         UseForProduction = Manufacturing,
         Maintenance = 3,
-        _Destination = 4
+        _Destination = 4,
+        Location = Both,
     }
 
     /// <summary>
@@ -384,6 +385,8 @@ namespace ZALDETIA.SchedulerNET
         InventoryForecasting = 20,
         BarCodingInvAdjustment = ScanAdjustInventory,
         InventoryRequest = ScanInventoryRequest,
+        adSPEUpdateStatus = ScanWorkOrderAsComplete,
+        adSPEPrintForm = ScanPrintLabel,
     }
 
     public enum ScheduleControlSource
@@ -473,6 +476,8 @@ namespace ZALDETIA.SchedulerNET
         rptWorkOrderDetail,
         rptShipment,
         FilteredReport,
+        WorkorderManagementPrintLabel = Labels,
+        WorkOrderManagementCutListReport = CutList,
     }
 
     /// <summary>
@@ -531,6 +536,7 @@ namespace ZALDETIA.SchedulerNET
         ParentMasterSchedule = 0,
         MasterSchedule = 1,
         WorkCenter = 2,
+        Manage = 3,
     }
 
     public enum SetupItemMasterControlType

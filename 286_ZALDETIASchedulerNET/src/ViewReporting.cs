@@ -11,6 +11,7 @@ using TormeVex.Scheduling;
 using ZALDETIA.View;
 using ZALDETIA.ActiveReports;
 using ZALDETIA.Errorhandler;
+using ReportingShared;
 
 
 namespace ZALDETIA.SchedulerNET
@@ -139,7 +140,7 @@ namespace ZALDETIA.SchedulerNET
 
             // The XML is written next to the executing assembly under a new GUID name, so
             // concurrent runs never share a file; the data-source branch below may redirect it.
-            string ss = sTemp.Substring(0, sTemp.LastIndexOf("\\")) + "\\" + Guid.NewGuid().ToString() + ".xml";
+            string ss = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(sTemp), Guid.NewGuid().ToString() + ".xml");
             string result;
 			using (new ViewPerformanceTimer("GenerateReportXml", "Finished generating report xml", view, null))
 			{
@@ -742,7 +743,7 @@ namespace ZALDETIA.SchedulerNET
 			try
 			{
 					
-				ActiveReportWrapper oReportWrapper = new ActiveReportWrapper(report.LayoutType, report.ScriptReferences, (report.Definition), false, report.RecordSetPattern, path, true);
+				ActiveReportWrapper oReportWrapper = new ActiveReportWrapper(report.LayoutType, report.ScriptReferences, (report.Definition), false, report.RecordSetPattern, path);
 
 				// With data access available, only the subreports the data refers to are loaded,
 				// and none are loaded if that list is empty. Without it, every report in
@@ -764,7 +765,7 @@ namespace ZALDETIA.SchedulerNET
 				document.DocumentName=report.Name;
 				// The printer name goes on the document only for Layout reports, and only when the
 				// printer is valid.
-				if(document.LayoutType.Equals(ActiveReportLayoutType.Layout) && MyUtilities.GetValidPrinter(printerSetting.PrinterName))
+				if(!document.LayoutType.Equals(ActiveReportLayoutType.FIXED) && MyUtilities.GetValidPrinter(printerSetting.PrinterName))
 					document.PrinterName = printerSetting.PrinterName;
 				oReportWrapper.RunReport(true);
 
@@ -774,7 +775,7 @@ namespace ZALDETIA.SchedulerNET
 				if (report.ReportPrinterSettings.Length > 0) 
 				{
 					PrinterSettings thisPrinterSetting= new PrinterSettings();
-					thisPrinterSetting=TormeVex.Printers.DeserializeReportPrinterSettings(report.ReportPrinterSettings);
+					thisPrinterSetting=Printers.DeserializeReportPrinterSettings(report.ReportPrinterSettings);
 					thisPrinterSetting.PrinterName = printerSetting.PrinterName;
 					thisPrinterSetting.Copies = printerSetting.Copies;
 					printerSetting = thisPrinterSetting;
@@ -786,7 +787,7 @@ namespace ZALDETIA.SchedulerNET
 				if (report.ReportPageSettings.Length > 0) 
 				{
 					PageSettings thisPageSettings= new PageSettings();
-					thisPageSettings=TormeVex.Printers.DeserializeReportPageSettings(report.ReportPageSettings);
+					thisPageSettings=Printers.DeserializeReportPageSettings(report.ReportPageSettings);
 					printerSetting.DefaultPageSettings.Color=thisPageSettings.Color;
 					printerSetting.DefaultPageSettings.Landscape=thisPageSettings.Landscape;
 					printerSetting.DefaultPageSettings.PaperSize=thisPageSettings.PaperSize;

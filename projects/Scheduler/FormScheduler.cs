@@ -53,6 +53,8 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Bar Coding", "Parent Container", () => { FormScanParentContainer form = new FormScanParentContainer(); form.Initialize(m_oConfig, m_oAppObject, m_oDataAccess); return form; });
             AddScreen("Bar Coding", "Load Work Order To Shipment", () => { FormLoadWorkOrderToShipment form = new FormLoadWorkOrderToShipment(); form.Initialize(m_oDataAccess, m_oConfig, m_oAppObject); return form; });
             AddScreen("Bar Coding", "Unload Container", () => { FormScanUnloadContainer form = new FormScanUnloadContainer(); form.Initialize(m_oConfig, m_oDataAccess); return form; });
+            AddScreen("Bar Coding", "Scan Work Order as Complete", () => { FormUpdateWorkOrderStatusRevised form = new FormUpdateWorkOrderStatusRevised { FormFromStatus = FormFrom.adFormCompleteWorkOrder }; form.Initialize(m_oDataAccess, m_oConfig, TormeVex.Scheduling.ScheduledStatus.ProductionComplete, m_oAppObject); return form; });
+            AddScreen("Bar Coding", "Scan Print Label", () => { FormScanLabelReportRevised form = new FormScanLabelReportRevised(); form.Initialize(m_oDataAccess, m_oConfig, TormeVex.Scheduling.ScheduledStatus.ProductionComplete, m_oAppObject); return form; });
         }
 
         /// <summary>The entries, as "area/screen".</summary>

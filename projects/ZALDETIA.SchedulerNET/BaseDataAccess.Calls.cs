@@ -185,13 +185,13 @@ namespace ZALDETIA.SchedulerNET
             FillViewItems(View, Query("GetOrderPartViewItems", "@PartID", PartID, "@VendorID", VendorID));
         }
 
-        /// <summary>One item per row, one value per view field from the column of its backend name.</summary>
-        public static void FillViewItems(IView View, DataTable Table)
+        /// <summary>One item per row, one value per view field from the column of its backend name; Tag makes an item's tag from its row.</summary>
+        public static void FillViewItems(IView View, DataTable Table, Func<DataRow, IViewTag> Tag = null)
         {
             View.ViewItems.Clear();
             foreach (DataRow row in Table.Rows)
             {
-                ViewItem item = new ViewItem { Tag = new ViewTag() };
+                ViewItem item = new ViewItem { Tag = Tag == null ? new ViewTag() : Tag(row) };
                 foreach (ViewField field in View.Fields)
                 {
                     string column = Table.Columns.Contains(field.BackendName) ? field.BackendName : field.DBColumnName;

@@ -240,7 +240,7 @@ namespace ZALDETIA.SchedulerNET
             return table.Rows.Count == 0 ? null : FillObject<ActiveReport>(table.Rows[0]);
         }
 
-        public virtual IActiveReport GetSchedulerActiveReport(string ReportID, bool WithDefinition)
+        public virtual SchedulerActiveReport GetSchedulerActiveReport(string ReportID, bool WithDefinition)
         {
             DataTable table = Query("GetSchedulerActiveReport", "@ReportID", ReportID, "@WithDefinition", WithDefinition);
             return table.Rows.Count == 0 ? null : FillObject<SchedulerActiveReport>(table.Rows[0]);

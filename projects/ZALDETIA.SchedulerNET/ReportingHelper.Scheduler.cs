@@ -10,5 +10,10 @@ namespace ReportingShared
         {
             SaveReportDataSourceAndAddDataSourceInfo(report, reportDataSourcePath, existingFilePath, user == null ? string.Empty : user.UserName, oDA);
         }
+
+        public static void AddDataSourceInfo(ref string xml, SchedulerActiveReport report, clsUser user, BaseDataAccess oDA)
+        {
+            AddDataSourceInfo(ref xml, report, user == null ? string.Empty : user.UserName, oDA);
+        }
     }
 }

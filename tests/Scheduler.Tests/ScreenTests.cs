@@ -16,7 +16,7 @@ using ZALDETIA.User;
 namespace ZALDETIA.SchedulerNET.Tests
 {
     /// <summary>Stands in for the scheduler database: answers the screens' calls with the rows a test gives and keeps what they write.</summary>
-    public class ScreenData : BaseDataAccess
+    public partial class ScreenData : BaseDataAccess
     {
         public Dictionary<DateTime, List<int>> ScheduleExclusions = new Dictionary<DateTime, List<int>>();
         public List<string> Writes = new List<string>();
@@ -64,9 +64,11 @@ namespace ZALDETIA.SchedulerNET.Tests
             return PurchaseOrders.TryGetValue(PurchaseOrderNumber, out order) ? order : null;
         }
 
+        public List<SubLocation> SubLocations = new List<SubLocation>();
+
         public override List<SubLocation> GetSubLocationsSorted(int LocationID)
         {
-            return new List<SubLocation>();
+            return SubLocations.Where(s => s.LocationID == LocationID).ToList();
         }
 
         public override DataTable GetScanWorkOrderCompleteQueueInfo()
@@ -454,7 +456,8 @@ namespace ZALDETIA.SchedulerNET.Tests
 
         public override ScanPreferencesList LoadPreferencesScanning(ScanPreferencesEnum Form)
         {
-            return new ScanPreferencesList { ScanPreferencesEnum = Form };
+            ScanPreferencesList saved;
+            return SavedPreferences.TryGetValue(Form, out saved) ? saved : new ScanPreferencesList { ScanPreferencesEnum = Form };
         }
 
         public override ShipmentList GetShipments(ShipmentStatus[] Statuses)
@@ -489,7 +492,7 @@ namespace ZALDETIA.SchedulerNET.Tests
     }
 
     /// <summary>The main window's screens, each made and set up through its own Initialize, on data handed in.</summary>
-    public class ScreenTests : IDisposable
+    public partial class ScreenTests : IDisposable
     {
         private readonly string m_sFolder = Path.Combine(Path.GetTempPath(), "scheduler-screens-" + Guid.NewGuid().ToString("N"));
         private readonly ScreenData m_oData = new ScreenData();

@@ -753,7 +753,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                 scanStatusControl1.UpdateScanStatusPanelColor(Color.White);
                 workOrderDetails1.HideShowDetails(true);//show edit controls for admin
                 workOrderDetails1.SetDetails(oWorkOrderInfoList);
-                UpdateImage(oWorkOrder.LineItemImage);
+                UpdateImage(m_oDA.GetImageForWorkOrder(oWorkOrder.LineItemID, m_oDA.ResolutionWidth, m_oDA.ResolutionHeight));
 
                 SavePreferences();
             }
@@ -1020,7 +1020,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
         private bool PrintReport(WorkOrderInfoList workOrderList, bool print, AssemblySequenceList oAssmList, string ScanValue)
         {
             bool bPrinted = true;
-            string sDefaultPrinter = MyUtilities.GetDefaultPrinter();
+            string sDefaultPrinter = TormeVex.MyUtilities.GetDefaultPrinter();
 
             if (this.cbxReport.SelectedValue != null)
             {
@@ -1276,7 +1276,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                                                     workOrderDetails1.Visible = true;
                                                     this.ctlAssemblyDetails.Visible = false;
 
-                                                    UpdateImage(oWorkOrder.LineItemImage);
+                                                    UpdateImage(m_oDA.GetImageForWorkOrder(oWorkOrder.LineItemID, m_oDA.ResolutionWidth, m_oDA.ResolutionHeight));
                                                 }
                                             }
                                         }
@@ -1374,6 +1374,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                 // Empty entries are dropped. For example, with "|" as the delimiter, "1234||"
                 // yields the single token "1234".
                 List<string> oInputs = new List<string>(m_sInput.Split(new string[] { m_oConfig.ScanFormDelimiter }, StringSplitOptions.RemoveEmptyEntries));
+                m_sInput = string.Empty;
                 int iParseTest = -1;
 
                 if (oInputs.Count == 0)

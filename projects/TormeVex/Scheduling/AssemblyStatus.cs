@@ -5,6 +5,7 @@ namespace TormeVex.Scheduling
     {
         NotScheduled = 0,
         InProduction = 1,
-        Complete = 2
+        Complete = 2,
+        ALL = 3
     }
 }

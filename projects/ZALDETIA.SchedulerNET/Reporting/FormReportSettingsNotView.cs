@@ -58,6 +58,12 @@ namespace ZALDETIA.SchedulerNET
         public PaperSize PrinterPaperSize { get; private set; }
         public bool Landscape { get; private set; }
 
+        /// <summary>The printer chosen.</summary>
+        public string PrinterName
+        {
+            get { return IActiveReport.PrinterName; }
+        }
+
         /// <summary>The report, with the printer settings chosen.</summary>
         public IActiveReport IActiveReport { get; private set; }
     }

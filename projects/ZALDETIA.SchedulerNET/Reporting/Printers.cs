@@ -3,7 +3,7 @@ using System.Drawing.Printing;
 using System.IO;
 using System.Runtime.Serialization.Formatters.Binary;
 
-namespace ZALDETIA.SchedulerNET
+namespace TormeVex
 {
     /// <summary>A report's stored printer and page settings (the serialized settings, in base 64) read back.</summary>
     public static class Printers

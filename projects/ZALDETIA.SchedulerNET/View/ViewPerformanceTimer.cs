@@ -15,6 +15,12 @@ namespace ZALDETIA.View
             this.Message = Message;
         }
 
+        /// <summary>As above, for a block that works on the view; the message counts its items, and names the details when there are any.</summary>
+        public ViewPerformanceTimer(string MethodName, string Message, IView View, object Details)
+            : this(MethodName, Message + " (" + View.ViewItems.Count + " items" + (Details == null ? string.Empty : ", " + Details) + ")")
+        {
+        }
+
         public string MethodName { get; private set; }
 
         public string Message { get; private set; }
