@@ -34,10 +34,24 @@ namespace ZALDETIA.SchedulerNET.Tests
             bool UpdateChildAssemblies, int Status, int SectionsComplete, Guid? QuoteID, int? UpdateQuantity, bool UpdateStatus, bool FromShipping,
             bool FromQueue, string ShipmentNumber, string AssemblyInstanceNumber, string PartSequenceNumber, bool Report, bool FromWorkOrderManager = false)
         {
-            Writes.Add("complete " + WorkOrderNumber + " at " + Location + "/" + SubLocation + (UpdateQuantity.HasValue ? " x" + UpdateQuantity : string.Empty));
+            Writes.Add("complete " + (WorkOrderNumber ?? "quote " + QuoteID) + " at " + Location + "/" + SubLocation + (UpdateQuantity.HasValue ? " x" + UpdateQuantity : string.Empty));
             WorkOrderInfoList found = new WorkOrderInfoList();
             found.AddRange(WorkOrders.Where(w => w.WorkOrderNumber.StartsWith(WorkOrderNumber.Replace("%of%", string.Empty))));
             return found;
+        }
+
+        public Dictionary<string, Guid> Quotes = new Dictionary<string, Guid>();
+
+        public override DataSet GetQuoteInfoByQuoteNumber(string QuoteNumber, bool WithLineItems)
+        {
+            DataSet quote = new DataSet();
+            DataTable rows = quote.Tables.Add("Quote");
+            rows.Columns.Add("QuoteID");
+            rows.Columns.Add("QuoteNumber");
+            rows.Columns.Add("ClientName");
+            if (Quotes.ContainsKey(QuoteNumber))
+                rows.Rows.Add(Quotes[QuoteNumber].ToString(), QuoteNumber, "Harbor Homes");
+            return quote;
         }
 
         public override string GetImageForWorkOrder(Guid LineItemID, int Width, int Height)
@@ -132,6 +146,26 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Scan(scan, "10x1");
                 Assert.Equal("Invalid input: 10x1", Find<Label>(scan, "lblScanStatus").Text);
                 Assert.Equal(new[] { "complete 1001 %of% at /", "complete 1002 %of% at /" }, m_oData.Writes);
+            }
+        }
+
+        [Fact]
+        public void AScannedSalesOrderCompletesItsWorkOrdersByItsQuoteAndAnUnknownOneIsRefused()
+        {
+            Guid quote = Guid.NewGuid();
+            m_oData.Quotes.Add("5120", quote);
+
+            using (Form scan = (Form)m_oWindow.OpenScreen("Bar Coding/Scan Work Order as Complete"))
+            {
+                Find<RadioButton>(scan, "optSalesOrder").Checked = true;
+                Scan(scan, "5119");
+                Assert.Equal("Sales order # 5119 was not found", Find<Label>(scan, "lblScanStatus").Text);
+                Assert.Empty(m_oData.Writes);
+
+                Scan(scan, "5120");
+                Assert.Equal("Non-manufactured work orders for sales order # 5120 have been updated to ProductionComplete", Find<Label>(scan, "lblScanStatus").Text);
+                Assert.Equal("Sales Order #5120\r\nHarbor Homes", Find<Label>(scan, "lblSalesOrderDetails").Text);
+                Assert.Equal(new[] { "complete quote " + quote + " at /" }, m_oData.Writes);
             }
         }
 
