@@ -763,7 +763,7 @@ namespace ZALDETIA.SchedulerNET
 
 				ActiveReportDocument document = oReportWrapper.GetDocument();
 				document.DocumentName=report.Name;
-				// The printer name goes on the document only for Layout reports, and only when the
+				// The printer name goes on the document for all but Fixed layout reports, and only when the
 				// printer is valid.
 				if(!document.LayoutType.Equals(ActiveReportLayoutType.FIXED) && MyUtilities.GetValidPrinter(printerSetting.PrinterName))
 					document.PrinterName = printerSetting.PrinterName;
