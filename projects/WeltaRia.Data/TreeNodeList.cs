@@ -4,7 +4,7 @@ using System.Collections.Generic;
 namespace WeltaRia.Data
 {
     /// <summary>A product tree: its top nodes.</summary>
-    public class TreeNodeList : List<TreeNode>
+    public partial class TreeNodeList : List<TreeNode>
     {
         public ArrayList ToArrayList()
         {

@@ -365,5 +365,87 @@ namespace WeltaRia.BusinessLogic
         {
             displayFunction(new CustomerPricingOutput { IsTBDPrice = true }, state);
         }
+
+        /// <summary>
+        /// The step set the configuration is walked through: the one the first window's PK picks
+        /// (its GetStepsForWindow hook, run through the window's library as the PK's other hooks are),
+        /// loaded by ID through the group's data access; else, and when the library has no such
+        /// hook, the current one. The state, null at every call, is not read.
+        /// </summary>
+        public static AvailableStepSetInformation GetStepsForConfiguration(AWindowGroup windowGroup, AvailableStepSetInformation currentSteps, object state)
+        {
+            var window = windowGroup.WindowSets.Cast<AWindowset>().SelectMany(ws => ws.Windows.Cast<AWindow>()).FirstOrDefault();
+            if (window == null || window.LibraryObject == null)
+            {
+                return currentSteps;
+            }
+
+            var results = new GetStepsForConfigurationResults { StepSetID = currentSteps == null ? 0 : currentSteps.ID };
+            try
+            {
+                window.LibraryObject.RunFunction("GetStepsForWindow", new GetStepsForConfigurationParams(), results, window);
+            }
+            catch (MissingMethodException)
+            {
+                return currentSteps;
+            }
+
+            if (results.StepSetID <= 0 || (currentSteps != null && currentSteps.ID == results.StepSetID))
+            {
+                return currentSteps;
+            }
+
+            return ((IAppDataAccess)windowGroup.DataAccess).GetStepSetInformation(results.StepSetID) ?? currentSteps;
+        }
+
+        /// <summary>
+        /// Removes the window sets that asked to be removed before the group is updated. No model
+        /// member holds such a request and nothing in the tree makes one, so no window set is removed.
+        /// </summary>
+        public static void ProcessWindowsetRequestRemoval(AWindowGroup windowGroup)
+        {
+        }
+
+        /// <summary>The product photos among the group's available drawings (shown in DEC mode, with an image).</summary>
+        public static DrawingSectionList GetProductPhotos(AWindowGroup windowGroup)
+        {
+            return AvailableDrawings(windowGroup).GetProductPhotos();
+        }
+
+        /// <summary>
+        /// The group's available drawings; only those DEC mode shows when asked. The state, null at
+        /// every call, is not read.
+        /// </summary>
+        public static DrawingSectionList GetAvailableDrawingsForDEC(AWindowGroup windowGroup, object state, bool onlyShownOnDEC)
+        {
+            var drawings = AvailableDrawings(windowGroup);
+            return onlyShownOnDEC ? drawings.GetDrawingsToShow() : drawings;
+        }
+
+        /// <summary>The drawings the group's window group class makes available (a PK's class overrides it); none for another group.</summary>
+        private static DrawingSectionList AvailableDrawings(AWindowGroup windowGroup)
+        {
+            var group = windowGroup as WindowGroup;
+            return (group == null ? null : group.GetAvailableDrawings()) ?? new DrawingSectionList();
+        }
+
+        /// <summary>
+        /// Whether the unit being copied may be mulled at the selected sites: the window set copied
+        /// (a partial copy's window's own) must be one the sites' stacking inclusions allow. Nothing
+        /// is checked when no unit is copied or no site is selected. The long check is the only one
+        /// the callers make; its flag is not read.
+        /// </summary>
+        public static bool CanMullThisUnit(bool longCheck, bool mullAndCopy, AWindowset windowsetToCopy, AWindow windowToCopy,
+            MullingSiteList selectedMullingSites, AWindowGroup windowGroup, int tokenID)
+        {
+            var windowset = windowsetToCopy ?? (windowToCopy == null ? null : windowToCopy.ParentWindowset);
+            if (!mullAndCopy || windowset == null || selectedMullingSites == null || selectedMullingSites.Count == 0)
+            {
+                return true;
+            }
+
+            var includes = ((IAppDataAccess)windowGroup.DataAccess).GetIncludes(selectedMullingSites.GetInclusionFilters());
+            return includes != null && includes.Contains(windowset.WSID);
+        }
     }
 }

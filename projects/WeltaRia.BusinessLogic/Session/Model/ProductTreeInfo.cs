@@ -9,11 +9,12 @@ namespace WeltaRia.BusinessLogic
     {
         /// <summary>The tree's top nodes (<see cref="TreeNode"/>).</summary>
         public ArrayList ProductTree { get; private set; }
-        public bool RestrictToWindowsets { get; private set; }
+        /// <summary>The window sets the tree is limited to; null for all.</summary>
+        public List<int> RestrictToWindowsets { get; private set; }
         public bool DecMode { get; private set; }
         public MullingSiteList SelectedMullingSites { get; private set; }
 
-        public static ProductTreeInfo CreateForMainConfiguratorDecMode(ICollection productTree, bool restrictToWindowsets)
+        public static ProductTreeInfo CreateForMainConfiguratorDecMode(ICollection productTree, List<int> restrictToWindowsets)
         {
             return new ProductTreeInfo { ProductTree = new ArrayList(productTree), RestrictToWindowsets = restrictToWindowsets, DecMode = true };
         }
@@ -40,7 +41,6 @@ namespace WeltaRia.BusinessLogic
             {
                 ProductTree = new ArrayList(productTree),
                 QuickCodes = quickCodes,
-                RestrictToWindowsets = true,
                 SelectedMullingSites = selectedMullingSites,
             };
         }

@@ -1,0 +1,133 @@
+using System;
+using System.Collections;
+using System.Data.SQLite;
+using System.IO;
+using TormeVex;
+using TormeVex.Brands;
+using TormeVex.CentralizedProductFiltering;
+using WeltaRia.Data;
+using Xunit;
+
+namespace WeltaRia.BusinessLogic.Tests
+{
+    /// <summary>The DEC business logic's step set, drawings and copy check, over a brand's local database.</summary>
+    public class BusinessLogicDECStepsAndDrawingsTests : IDisposable
+    {
+        private readonly string _dir = Path.Combine(Path.GetTempPath(), "WeltaRiaBusinessLogicTests", Guid.NewGuid().ToString("N"));
+
+        public BusinessLogicDECStepsAndDrawingsTests()
+        {
+            Directory.CreateDirectory(_dir);
+            Execute("CREATE TABLE DBSchema (SchemaVersion int)",
+                "INSERT INTO DBSchema VALUES (" + (int)DBSchemaVersions.Thirty_Second + ")",
+                "CREATE TABLE StepSets (ID int, Displayname text)",
+                "INSERT INTO StepSets VALUES (6, 'Model construction')",
+                "CREATE TABLE Steps (ID int, StepSetID int, DisplayName text, DisplayOrder int)",
+                "CREATE TABLE StepMembers (StepID int, DisplayOrder int, QuestionID text, WrappingQuestionID text, WindowDimensionID text, WindowGroupDimensionID text, " +
+                "WindowSetDimensionID text, GrilleAppQuestionID text, GrillePatternQuestionID text, GrilleQuestionID text, ExtensibleMullQuestionID text, " +
+                "SpecialConfiguratorQuestionID text, QuestionType int)",
+                "CREATE TABLE CustomInclusions (WindowSetID int, WindowSetIncluded int, location int)",
+                "INSERT INTO CustomInclusions VALUES (7, 8, " + (int)CustomLocation.LOCATION_OUTSIDE + ")");
+        }
+
+        public void Dispose()
+        {
+            SQLiteConnection.ClearAllPools();
+            try { Directory.Delete(_dir, true); } catch (IOException) { }
+        }
+
+        private string Database { get { return Path.Combine(_dir, "paradigmplus.db3"); } }
+
+        private void Execute(params string[] statements)
+        {
+            using (var connection = new SQLiteConnection("Data Source=" + Database))
+            {
+                connection.Open();
+                foreach (var sql in statements)
+                {
+                    using (var command = new SQLiteCommand(sql, connection))
+                    {
+                        command.ExecuteNonQuery();
+                    }
+                }
+            }
+        }
+
+        private LocalDataAccess Open()
+        {
+            var data = new LocalDataAccess { WorkingPath = _dir };
+            data.Initialize(Database, null, null, string.Empty, null, null, null, new ParadigmPerformanceList(),
+                PKDataMethods.PKDLLDataMethod, new ParadigmPlusAppConfig(string.Empty, _dir), 5, new Hashtable(), DateTime.Today, DateTime.Today, false,
+                null, new BrandList(), 1, ManufacturerMeasurementTypes.Imperial, ManufacturerMeasurementTypes.Imperial, string.Empty, null, null,
+                null, null, null, null, DateTime.Today, null, string.Empty, new CentralizedProductFilterRuleSet(), WebConfiguratorContext.Unknown);
+            return data;
+        }
+
+        /// <summary>A PK library whose transform logic picks a step set for the window, as a PK's GetStepsForWindow does.</summary>
+        public class StepPickingLibrary : VSALibrary
+        {
+            public int StepSetID { get; set; }
+
+            public void GetStepsForWindow(GetStepsForConfigurationParams parameters, GetStepsForConfigurationResults results, AWindow window)
+            {
+                results.StepSetID = StepSetID;
+            }
+        }
+
+        private static WindowGroup GroupOfOneWindow(IDataAccess dataAccess, AVSALibrary library, int wsid)
+        {
+            var group = new WindowGroup { DataAccess = dataAccess };
+            var windowset = new Windowset { WSID = wsid, DataAccess = dataAccess };
+            windowset.Windows.Add(new Window { LibraryObject = library, ParentWindowset = windowset });
+            group.WindowSets.Add(windowset);
+            return group;
+        }
+
+        /// <summary>The step set the window's PK picks is loaded from the brand; a library without the hook keeps the current steps.</summary>
+        [Fact]
+        public void StepsComeFromThePKsChoice()
+        {
+            using (var data = Open())
+            {
+                var current = new AvailableStepSetInformation { ID = 2 };
+                var steps = BusinessLogicDEC.GetStepsForConfiguration(GroupOfOneWindow(data, new StepPickingLibrary { StepSetID = 6 }, 7), current, null);
+                Assert.Equal(new object[] { 6, "Model construction" }, new object[] { steps.ID, steps.DisplayName });
+
+                Assert.Same(current, BusinessLogicDEC.GetStepsForConfiguration(GroupOfOneWindow(data, new VSALibrary(), 7), current, null));
+            }
+        }
+
+        /// <summary>A copy may be mulled at a site only when the site's unit includes the copied window set.</summary>
+        [Fact]
+        public void ACopyMullsOnlyWhereItIsIncluded()
+        {
+            using (var data = Open())
+            {
+                var group = GroupOfOneWindow(data, null, 7);
+                var sites = new MullingSiteList { new MullingSite { Windowset = (AWindowset)group.WindowSets[0], OnRight = true } };
+
+                Assert.True(BusinessLogicDEC.CanMullThisUnit(true, true, new Windowset { WSID = 8 }, null, sites, group, 0));
+                Assert.False(BusinessLogicDEC.CanMullThisUnit(true, true, new Windowset { WSID = 9 }, null, sites, group, 0));
+            }
+        }
+
+        private class DrawnGroup : WindowGroup
+        {
+            public DrawingSectionList Drawings { get; set; }
+            public override DrawingSectionList GetAvailableDrawings() { return Drawings; }
+        }
+
+        /// <summary>DEC mode shows the group's drawings and, apart, its product photos.</summary>
+        [Fact]
+        public void DECShowsTheGroupsDrawingsAndPhotos()
+        {
+            var elevation = DrawingSection.GetApplicationDefault();
+            var photo = new DrawingSection(1, "Photo", false, false, true, false, false) { Type = DrawingSectionType.Photo, ImageName = "p.png" };
+            var group = new DrawnGroup { Drawings = new DrawingSectionList { elevation, photo } };
+
+            Assert.Same(photo, Assert.Single(BusinessLogicDEC.GetProductPhotos(group)));
+            Assert.Same(elevation, Assert.Single(BusinessLogicDEC.GetAvailableDrawingsForDEC(group, null, true)));
+            Assert.Equal(2, BusinessLogicDEC.GetAvailableDrawingsForDEC(group, null, false).Count);
+        }
+    }
+}
