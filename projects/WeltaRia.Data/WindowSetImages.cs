@@ -3,7 +3,7 @@ using System.IO;
 namespace WeltaRia.Data
 {
     /// <summary>A window set of a tree node with its images.</summary>
-    public class WindowSetImages
+    public partial class WindowSetImages
     {
 
         public MemoryStream Image { get; set; }

@@ -5,7 +5,7 @@ using WeltaRia.Data;
 namespace WeltaRia.BusinessLogic
 {
     /// <summary>The business logic of adding a product to a window group: product selection, quick codes, stacking and mulling.</summary>
-    public class AddFormBusinessLogic
+    public partial class AddFormBusinessLogic
     {
         public AddFormBusinessLogic(MultiBrandDataAccess allDataAccess, ConfiguratorAppObject appObject, bool skipDBFieldUpdateCheck)
         {

@@ -9,7 +9,7 @@ using TormeVex.Quotation;
 namespace WeltaRia.BusinessLogic
 {
     /// <summary>The configuration session's shared steps: starting, numbering and finishing its lines.</summary>
-    public static class ConfigurationSessionHelper
+    public static partial class ConfigurationSessionHelper
     {
         /// <summary>
         /// The number of the line that follows the session's last finished line: its number plus the
@@ -166,6 +166,10 @@ namespace WeltaRia.BusinessLogic
             Question question = (Question)questionInfo.Dimension ?? questionInfo.Question;
             if (question == null)
             {
+                if (productSelectionSection != null && productSelectionSection.SubQuestions.Contains(questionInfo))
+                {
+                    AddProductSelectionAnswerTags(tags, questionInfo, configInfo, currentProductTree);
+                }
                 return tags;
             }
 

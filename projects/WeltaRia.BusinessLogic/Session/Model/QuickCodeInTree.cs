@@ -1,7 +1,7 @@
 namespace WeltaRia.BusinessLogic
 {
     /// <summary>A quick code placed in the product tree, offered as a product selection answer.</summary>
-    public class QuickCodeInTree
+    public class QuickCodeInTree : IProductTreeImage
     {
         public QuickCodeInTree(QuickCode quickCode)
         {
@@ -9,5 +9,10 @@ namespace WeltaRia.BusinessLogic
         }
 
         public QuickCode QuickCode { get; private set; }
+
+        public ProductTreeImageType Type
+        {
+            get { return ProductTreeImageType.Quickcode; }
+        }
     }
 }
