@@ -59,7 +59,7 @@ namespace WeltaRia.BusinessLogic
 
         /// <summary>
         /// The answers of a product selection question: the child nodes of the node it stands for
-        /// (of the tree's top for the top question), then the window sets offered under that node.
+        /// (of the tree's top for the top question), then the window sets and quick codes offered under that node.
         /// </summary>
         private static void AddProductSelectionAnswerTags(List<AnswerTag> tags, QuestionInformation questionInfo, ConfigurationSessionParameters configInfo,
             ProductTreeInfo currentProductTree)
@@ -74,7 +74,7 @@ namespace WeltaRia.BusinessLogic
             {
                 var addForm = new AddFormBusinessLogic(configInfo.AllDataAccess, configInfo.ConfiguratorAppObject, false);
                 var nodeData = new TreeNodeData { BrandID = questionInfo.TreeNode.BrandID, ID = questionInfo.TreeNode.ID };
-                foreach (var image in addForm.GetProductTreeImagesForTreeNode(nodeData, currentProductTree, new List<QuickCode>()))
+                foreach (var image in addForm.GetProductTreeImagesForTreeNode(nodeData, currentProductTree, currentProductTree.QuickCodes ?? new List<QuickCode>()))
                 {
                     tags.Add(new AnswerTag(null) { ProductTreeImageKind = image.Type, ProductTreeImage = image });
                 }
