@@ -28,16 +28,14 @@ namespace WeltaRia.BusinessLogic
 
         /// <summary>
         /// Product selection starts on the top question of the tree offered: the tree for
-        /// stacking or mulling a subconfigurator was handed, else the brand's full tree. The
+        /// stacking or mulling a subconfigurator was handed, else the brands' full tree. The
         /// assessment, the quick codes flag and the takeoff quantity flag are not read here.
         /// </summary>
         public static void InitializeProductSelection(ConfigurationSessionParameters configInfo, ItemBusinessLogic itemBusinessLogic, ConfigurationSessionContexts context,
             AWindowGroup assessmentWindowGroup, bool quickCodesAvailable, bool useExistingTakeoffQuantity, SubsessionContextInformation subconfiguratorContext,
             out ProductTreeInfo productTreeInfo, out QuestionSectionInformation productSelectionSection)
         {
-            productTreeInfo = subconfiguratorContext != null && subconfiguratorContext.ProductTreeForStackingOrMulling != null
-                ? subconfiguratorContext.ProductTreeForStackingOrMulling
-                : null;
+            productTreeInfo = subconfiguratorContext == null ? null : subconfiguratorContext.ProductTreeForStackingOrMulling;
             if (productTreeInfo == null)
             {
                 var previousCount = 0;
