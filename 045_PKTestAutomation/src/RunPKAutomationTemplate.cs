@@ -41,7 +41,7 @@ namespace PKTestAutomation
                 app = new clsApplicationObject(Directory.GetCurrentDirectory());
                 // Version must be set from the newest local ProfitKing configurator before remote
                 // data access is created.
-                app.VersionIDNoAppDomain = app.LocalDataAccess.GetNewestVersion(app.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.ProfitKing), true, false).Version;
+                app.VersionIDNoAppDomain = app.LocalDataAccess.GetNewestVersion(app.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.PK), true, false).Version;
                 app.CreateRemoteDataAccessSQL(true);
 
 

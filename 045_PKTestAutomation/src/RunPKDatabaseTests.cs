@@ -153,7 +153,7 @@ namespace PKTestAutomation
             using (SqlConnection conn = this.m_oEditorApp.GetOpenMainPPConnection())
             {
                 // load a full brands list and set the connection to the current database
-                BrandList brands = BrandsHelper.GetBrands(conn, BrandStatus.Active, false);
+                BrandList brands = BrandsHelper.GetBrands(conn, BrandStatus.Active, null, false);
                 // Points every brand at the current database's connection string, so the brand
                 // returned below carries that connection.
                 brands.SetSqlConnectionFromParadigmConnection(this.m_oPKToolsConfig.ParadigmPlusConnectionString);

@@ -764,6 +764,7 @@ namespace TormeVex
         Low,
         Normal,
         NORMAL,
+        Medium = Normal,
     }
 
     /// <summary>
@@ -774,7 +775,8 @@ namespace TormeVex
         NotSpecified,
         UnitTest,
         PKTestBed,
-        PKDatabase
+        PKDatabase,
+        PKConformanceRulesAuto = PKDatabase
     }
     
     public enum EmailSourceType

@@ -5,5 +5,6 @@ namespace TormeVex.PKConformanceRules
     {
         public string ParadigmPlusConnectionString { get; set; }
         public string PKImagesPath { get; set; }
+        public TormeVex.Brands.BrandList Brands { get; set; }
     }
 }

@@ -3,6 +3,7 @@ namespace TormeVex
     public enum PKAutomationTemplateTypeEnum
     {
         PKTesting,
+        DatabaseConformanceRules,
 
     }
 }

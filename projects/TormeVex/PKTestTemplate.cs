@@ -13,7 +13,7 @@ namespace TormeVex
             Type = type;
         }
 
-        public List<TormeVex.PKConformanceRules.PKConformanceRule> DatabaseConformanceRules { get; set; }
+        public TormeVex.PKConformanceRules.PKConformanceRuleList DatabaseConformanceRules { get; set; } = new TormeVex.PKConformanceRules.PKConformanceRuleList();
 
         public int ID { get; set; }
         public string Name { get; set; }

@@ -69,6 +69,12 @@ namespace ZALDETIA.LocalDataAccess
             return newest;
         }
 
+        /// <summary>The form 036 and 045 call; as with GetAllConfigurators, the local store's released versions are all there is.</summary>
+        public ConfiguratorStruct GetNewestVersion(Guid ConfiguratorID, bool IncludeTestPK, bool IncludeOtherVendors)
+        {
+            return GetNewestVersion(ConfiguratorID);
+        }
+
         /// <summary>The newest installed version of each configurator. The local store holds released PK versions only.</summary>
         public ConfiguratorStructList GetAllConfigurators(bool IncludeTestPK)
         {

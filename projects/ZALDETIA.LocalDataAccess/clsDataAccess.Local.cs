@@ -25,7 +25,7 @@ namespace ZALDETIA.LocalDataAccess
         private readonly BrandDatabaseType m_eBraberenDBType;
         private readonly string m_sDatabasePath;
         private readonly string msSavePath;
-        private readonly Guid gUserID;
+        private Guid gUserID;
         private readonly LocalDataAccessConfiguration m_oAppConfig;
         private readonly CacheOptions m_oCacheOptions;
         private DeferredConversionDataList m_lDeferredConversionData;
@@ -44,6 +44,7 @@ namespace ZALDETIA.LocalDataAccess
         public Guid UserID
         {
             get { return gUserID; }
+            set { gUserID = value; }
         }
 
         /// <summary>An open connection to the local database.</summary>

@@ -1,0 +1,30 @@
+using System;
+using TormeVex;
+using TormeVex.Brands;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.User;
+
+namespace ZALDETIA.ApplicationObject
+{
+    /// <summary>The application object of the unattended tools (045's PK test automation, 036's unit test run).</summary>
+    public partial class clsApplicationObject
+    {
+        /// <summary>
+        /// An application object on the configuration in the folder given, with the local database it
+        /// names as its data access and no user signed in yet (the caller fills the user afterwards).
+        /// </summary>
+        public clsApplicationObject(string AppPath)
+        {
+            this.AppPath = AppPath;
+            AppConfig = new clsApplicationConfiguration(AppPath);
+            User = new clsUser();
+            string sDatabase = AppConfig.LocalBrabeRenDatabase;
+            BrandDatabaseType eDatabaseType = ZALDETIA.LocalDataAccess.DBFactory.GetDataProviderType(sDatabase) == DataProviderType.SQLite ? BrandDatabaseType.SqlLite : BrandDatabaseType.Access;
+            LocalDataAccess = new ZALDETIA.LocalDataAccess.clsDataAccess(eDatabaseType, sDatabase, AppPath, Guid.Empty, AppConfig, new ZALDETIA.LocalDataAccess.CacheOptions());
+            DataAccess = LocalDataAccess;
+        }
+
+        /// <summary>Set by the PK test automation before it runs the rules.</summary>
+        public bool RunningFromTestHarness { get; set; }
+    }
+}

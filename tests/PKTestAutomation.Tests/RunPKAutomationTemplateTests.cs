@@ -1,0 +1,61 @@
+using System;
+using System.Data.Common;
+using System.IO;
+using System.Reflection;
+using TormeVex;
+using TormeVex.Brands;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.LocalDataAccess;
+
+namespace PKTestAutomation.Tests
+{
+    public class RunPKAutomationTemplateTests
+    {
+        /// <summary>
+        /// Main makes the application object over the local database beside it (its newest PK
+        /// version), then refuses a template ID that is not a number, before any server call.
+        /// </summary>
+        [Fact]
+        public void MainSetsUpOverTheLocalDatabaseThenRefusesATemplateIDThatIsNotANumber()
+        {
+            Assembly program = typeof(PKAutomationHelper).Assembly;
+            string folder = Path.GetDirectoryName(program.Location);
+            string database = Path.Combine(folder, "Braberen.sdf");
+            string log = Path.Combine(folder, "RunPKTestTemplate.log");
+            string current = Directory.GetCurrentDirectory();
+            File.Delete(log);
+            try
+            {
+                clsDataAccess localData = new clsDataAccess(BrandDatabaseType.SqlLite, database, folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
+                using (DbConnection connection = localData.GetDBConnection())
+                using (DbCommand command = connection.CreateCommand())
+                {
+                    Guid configuratorID = Guid.NewGuid();
+                    command.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
+                        "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
+                        "INSERT INTO Configurators VALUES ('" + configuratorID + "', " + (int)ConfiguratorTypes.PK + ", 'PK', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
+                        "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 100, 2, 'PK100');";
+                    command.ExecuteNonQuery();
+                }
+
+                program.GetType("PKTestAutomation.RunPKAutomationTemplate")
+                    .GetMethod("Main", BindingFlags.NonPublic | BindingFlags.Static)
+                    .Invoke(null, new object[] { new[] { "five" } });
+
+                string text = File.ReadAllText(log);
+                Assert.Contains("The PK Automation process has begun.", text);
+                Assert.Contains("must be provided in Integer format", text);
+                Assert.Contains("The PK automation process is complete.", text);
+                Assert.DoesNotContain("Exception", text);
+            }
+            finally
+            {
+                Directory.SetCurrentDirectory(current);
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                File.Delete(database);
+                File.Delete(log);
+            }
+        }
+    }
+}
