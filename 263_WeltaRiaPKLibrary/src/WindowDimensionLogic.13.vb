@@ -149,7 +149,7 @@ Partial Public Class WindowDimensionLogic
     ''' </summary>
     Private Sub AdjustWindowFrameDimensionDisplayName(ByVal oW As Window)
 
-        Dim sTypeOfWindow_Exterior As String = GetQuestionCurrentBackEndValue(oW, QUESTION_TYPE_OF_WINDOW_EXTERIOR_UNITS)
+        Dim sTypeOfWindow_Exterior As String = GetQuestionCurrentBackEndValue(oW, "Unit", QUESTION_TYPE_OF_WINDOW_EXTERIOR_UNITS)
         Dim bDbleHungStudio As Boolean = CC_IsDoubleHungStudio(oW)
 
         If CC_IsSashKit(oW) Then
@@ -202,7 +202,7 @@ Partial Public Class WindowDimensionLogic
             'Rename all frame dimensions to Individual Frame .
             'Except for Replacement... rename those to just Window Width and Height which is done using RenameReplacementDimensons
 
-            Dim sTypeOfWindow_Universal As String = GetQuestionCurrentBackEndValue(oW, QUESTION_TYPE_UNIVERSAL_WINDOW)
+            Dim sTypeOfWindow_Universal As String = GetQuestionCurrentBackEndValue(oW, "Unit", QUESTION_TYPE_UNIVERSAL_WINDOW)
 
             ' Exact match, including the embedded inch mark.
             If sTypeOfWindow_Universal = "Replacement : 1 7/16"" Sash" Then

@@ -1,0 +1,81 @@
+Imports System.Collections
+Imports System.Data
+Imports WeltaRia
+Imports Xunit
+
+''' <summary>
+''' The brand's dimension logic (204/263's WindowDimensionLogic, PK library 215), created by the
+''' class factory as the configurator does and run by name as the shared functions run it.
+''' </summary>
+Public Class WindowDimensionLogicTests
+
+    Private Shared Function CallSize(ByVal name As String, ParamArray sizes As String()) As Dimension
+        Dim oDimension As New Dimension With {.BackendName = name, .DisplayName = name}
+        For Each size As String In sizes
+            Dim feet = size.Split("-"c)
+            oDimension.Answers.Add(New Answer With {.BackendName = size, .DisplayName = size, .FloatValue = CSng(feet(0)) * 12 + CSng(feet(1))})
+        Next
+        oDimension.Answers.Add(New Answer With {.BackendName = "Custom", .DisplayName = "Custom", .FloatValue = -1})
+        Return oDimension
+    End Function
+
+    ''' <summary>A hung unit, 29 by 58 1/2, its two sashes' glass one above the other.</summary>
+    Private Shared Function HungUnit() As Window
+        Dim unit As New Window
+        Dim asUnit As AWindow = unit
+        ' The library's query cache holds the unit's product tree node, as the shared functions
+        ' keep it (their local queries go through Jet's OLE DB, which Mono lacks).
+        Dim tree As New DataTable
+        tree.Columns.Add("NAME")
+        tree.Columns.Add("PARENT", GetType(Integer))
+        tree.Rows.Add("Double Hung", 0)
+        asUnit.LibraryObject = New VSALibrary With {.PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+        Dim windowset As New Windowset With {.Name = "Double Hung"}
+        windowset.Windows.Add(unit)
+        asUnit.ParentWindowset = windowset
+        asUnit.SeriesName = "Classic Series"
+        asUnit.SubUnitName = "Unit"
+        asUnit.Width = 29
+        asUnit.Height = 58.5
+        asUnit.Dimensions = New DimensionList From {CallSize("Call Width", "2-0", "2-6", "3-0"), CallSize("Call Height", "4-0", "5-0")}
+        asUnit.glass.Add(New Glass With {.StartX = 2, .StartY = 2, .Width = 25, .Height = 26})
+        asUnit.glass.Add(New Glass With {.StartX = 2, .StartY = 30, .Width = 25, .Height = 26})
+        Dim unitGroup As New QuestionGroup With {.BackendName = "Unit", .Name = "Unit"}
+        Dim nominal As New Question With {.BackendName = "Nominal Size"}
+        For Each size In {"2-6 x 5-0", "3-0 x 5-0", "Oversized"}
+            nominal.Answers.Add(New Answer With {.BackendName = size, .DisplayName = size})
+        Next
+        unitGroup.Questions.Add(nominal)
+        asUnit.QuestionGroups.Add(unitGroup)
+        Return unit
+    End Function
+
+    <Fact>
+    Public Sub AUnitsNextLargerSizeIsTheSmallestCallSizeThatHoldsItsBoxAndItsGlassGrowsWithIt()
+        Dim logic As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "215", "WindowDimensionLogic", 0)
+        Dim unit = HungUnit()
+        Dim aParams() As Object = {unit, "", 0.0F, 0.0F, Nothing, Nothing}
+
+        logic.GetType().GetMethod("GetNextLargerSizeInformation").Invoke(logic, aParams)
+
+        Assert.Equal("2-6 x 5-0", aParams(1))
+        Assert.Equal(30.0F, aParams(2))
+        Assert.Equal(60.0F, aParams(3))
+        ' One wider, the added 1 1/2 shared by the two sashes.
+        Assert.Equal({26.0F, 26.0F}, aParams(4))
+        Assert.Equal({26.75F, 26.75F}, aParams(5))
+
+        ' Filling the window set answers each unit's nominal size with it.
+        logic.AfterWindowSetFillWindows(unit.ParentWindowset)
+        Assert.Equal("2-6 x 5-0", unit.QuestionGroups("Unit").Questions("Nominal Size").CurrentAnswer.BackendName)
+
+        ' Wider than every call width: oversized, at its own size.
+        DirectCast(unit, AWindow).Width = 40
+        aParams = {unit, "", 0.0F, 0.0F, Nothing, Nothing}
+        logic.GetType().GetMethod("GetNextLargerSizeInformation").Invoke(logic, aParams)
+        Assert.Equal("Oversized", aParams(1))
+        Assert.Equal(40.0F, aParams(2))
+        Assert.Equal({25.0F, 25.0F}, aParams(4))
+    End Sub
+
+End Class
