@@ -19,5 +19,8 @@ namespace WeltaRia.Data
 
         /// <summary>The call sizes of the units of that short description.</summary>
         WeltaRia.CallWidthToCallHeightList GetWindowCallSizeAnswers(string ShortDescription);
+
+        /// <summary>A new instance of the parametric of that class.</summary>
+        object GetParametric(string Class);
     }
 }
