@@ -176,10 +176,10 @@ Partial Public Class CalcLimitations
                         iMaxHeight = testingSizeRange.Height
                         ' Both sides are rounded to 1/64 so that a unit exactly at the tested size
                         ' is not flagged by floating point noise.
-                        iMaxWidth = TormeVex.GeneralMath.Round(iMaxWidth, TormeVex.GeneralMath.RoundDirection._1_64)
-                        iMaxHeight = TormeVex.GeneralMath.Round(iMaxHeight, TormeVex.GeneralMath.RoundDirection._1_64)
-                        iWinWidth = TormeVex.GeneralMath.Round(common.Windows(iWinPos).Width, TormeVex.GeneralMath.RoundDirection._1_64)
-                        iWinHeight = TormeVex.GeneralMath.Round(common.Windows(iWinPos).Height, TormeVex.GeneralMath.RoundDirection._1_64)
+                        iMaxWidth = TormeVex.GeneralMath.Round(iMaxWidth, 1 / 64)
+                        iMaxHeight = TormeVex.GeneralMath.Round(iMaxHeight, 1 / 64)
+                        iWinWidth = TormeVex.GeneralMath.Round(common.Windows(iWinPos).Width, 1 / 64)
+                        iWinHeight = TormeVex.GeneralMath.Round(common.Windows(iWinPos).Height, 1 / 64)
                         Dim bIsDH As Boolean = CSSharedFunctions.CC_IsDoubleHung(common.Windows(iWinPos))
                         Dim bIsSH As Boolean = CSSharedFunctions.CC_IsSingleHung(common.Windows(iWinPos))
                         Dim bIsLat As Boolean = CSSharedFunctions.CC_IsLatitude(common.Windows(iWinPos))

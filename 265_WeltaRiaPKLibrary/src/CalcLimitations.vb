@@ -153,7 +153,7 @@ Partial Public Class CalcLimitations
         ' Runs after every step that is given strOverrideSize, so it sees the final value.
         CalculateLimitations_ValidateOverrideSize(common, strOverrideSize)
 
-        CalculateLimitations_ValidateApproval(common)
+        ValidateApproval(common)
 
         'Debugging
         CalculateLimitations_DebugAndTesting(common)

@@ -39,4 +39,9 @@ Partial Public Class PKDataAccess
         End Get
     End Property
 
+    ''' <summary>The rows the command gives, read forward once.</summary>
+    Public Function ExecuteReader(ByVal Command As String) As IDataReader
+        Return ExecuteQuery(Command).Tables(0).CreateDataReader()
+    End Function
+
 End Class

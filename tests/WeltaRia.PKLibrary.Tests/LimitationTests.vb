@@ -1,0 +1,62 @@
+Imports System.Collections
+Imports System.Data
+Imports WeltaRia
+Imports Xunit
+
+''' <summary>The limitations (190/265's CalcLimitations, PK library 225), created by the class factory as the configurator does.</summary>
+Public Class LimitationTests
+
+    ''' <summary>A question whose answers, all hidden, are the approval states.</summary>
+    Private Shared Function StateQuestion(ByVal window As AWindow, ByVal groupName As String, ByVal questionName As String) As Question
+        Dim oQuestion As New Question With {.BackendName = questionName, .QuestionType = QuestionTypes.Standard_Question}
+        For Each state In {"None Required", "Needs Approval", "Approved", "Not Approved"}
+            oQuestion.Answers.Add(New Answer With {.BackendName = state, .Visible = False})
+        Next
+        window.QuestionGroups.Add(New QuestionGroup With {.BackendName = groupName})
+        window.QuestionGroups(groupName).Questions.Add(oQuestion)
+        Return oQuestion
+    End Function
+
+    <Fact>
+    Public Sub ARequestForDrawingsFromADealerNeedsTheManufacturersApprovalAndNoSizeApproval()
+        Using database As New LocalDatabase()
+            Dim limits As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "225", "CalcLimitations", 0)
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            Dim windowset As New Windowset With {.Name = "Request For Drawings", .DisplayName = "Request For Drawings"}
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            asUnit.SeriesName = "Classic Series"
+            asUnit.SubUnitName = "Unit"
+            asUnit.ShortDescription = "Double Hung"
+            asUnit.Width = 29
+            asUnit.Height = 58.5
+            asUnit.PropertyBag = New Hashtable
+            asUnit.Dimensions = New DimensionList
+            asUnit.Grilleapp = New clsGrilleApp
+            asUnit.GrilleQuestionGroup = New GrilleQuestionGroup
+            asUnit.DataAccess = database.Open()
+            ' The library's query cache holds the unit's product tree node, as the shared functions
+            ' keep it (their local queries go through Jet's OLE DB, which Mono lacks).
+            Dim tree As New DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Double Hung", 0)
+            asUnit.LibraryObject = New VSALibrary With {.PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Component Parts"})
+            unit.QuestionGroups("Component Parts").Questions.Add(New Question With {.BackendName = "Quantity", .CurrentAnswer = New Answer With {.BackendName = "1", .FloatValue = 1}})
+            Dim sizeApproval = StateQuestion(unit, "Unit", "Milenix Size Approval")
+            Dim approvalProcess = StateQuestion(unit, "Bogus Group", "Milenix Approval Process")
+            Dim common As New VSACommon With {.WrappingQuestionGroups = New QuestionGroupList, .LibraryObject = asUnit.LibraryObject}
+            common.Windows.Add(unit)
+
+            limits.CalculateLimitations(common)
+
+            ' No step asked for a size approval; a dealer's drawings request waits for the manufacturer's.
+            Assert.Equal("None Required", sizeApproval.CurrentAnswer.BackendName)
+            Assert.Equal("Needs Approval", approvalProcess.CurrentAnswer.BackendName)
+            Assert.Contains(common.LimitationErrors, Function(l) l.Message.StartsWith("Manufacturer Note"))
+        End Using
+    End Sub
+
+End Class
