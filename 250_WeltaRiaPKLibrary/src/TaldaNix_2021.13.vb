@@ -152,7 +152,7 @@ Partial Public Class TaldaNix_2021
         If FoldingWindowPanelPrice = 0 Then FoldingWindowPanelPrice = fReturnFoldingDoorPrice
 
         ' Rounded away from zero, with the digits argument left at its default.
-        FoldingWindowPanelPrice = Round(FoldingWindowPanelPrice, , RoundDirection.AwayFromZero)
+        FoldingWindowPanelPrice = GeneralMath.Round(FoldingWindowPanelPrice, , GeneralMath.RoundDirection.AwayFromZero)
     End Function
 
     ''' <summary>

@@ -377,7 +377,7 @@ Partial Public Class TaldaNix_2021
         Dim SashBottom As Single
         Dim FrameBottom As Single
 
-        Dim tempCollection As WeltaRia.SubUnitCollection
+        Dim tempCollection As WeltaRia.SubUnitList
         Dim sTemp As String
 
         Dim VivanteHWUnit As Single

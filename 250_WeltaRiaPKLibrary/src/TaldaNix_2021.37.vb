@@ -739,7 +739,7 @@ Partial Public Class TaldaNix_2021
     Dim sLookupArg3 As Object = "-"
     Dim sLookupArg4 As Object = "-"
 
-    Dim bIsGlazingBeadKit As Boolean = CSSharedFunctions.CustomBoolean("IsComponentPartsGlazingBead", oCommon, oWindow)
+    Dim bIsGlazingBeadKit As Boolean = CSSharedFunctions.CustomCondition("IsComponentPartsGlazingBead", oWindow)
 
     Dim sPartDesc As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Pricing Lookup", False, "")
     nPriceBookID = Me.GetPriceBookID(oWindow.LibraryObject)

@@ -111,8 +111,8 @@ Partial Public Class TaldaNix_2021
 
         Dim lngGlassWidth As Single
         Dim lngGlassHeight As Single
-        Dim oLite As SubUnit
-        Dim oLites As SubUnitList
+        Dim oLite As AWindow
+        Dim oLites As WindowList
         oLites = oWindow.SubUnits.GetByType(SubUnitTypes.Glass)
         lngGlassWidth = 0
         ' With no glass sub-unit the glass width stays 0; only the first lite is read here.

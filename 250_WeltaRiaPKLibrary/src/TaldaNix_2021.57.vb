@@ -360,7 +360,7 @@ Partial Public Class TaldaNix_2021
         ' when priced as CS.
         If bIsCasementAwningPicture = False And bIsCasementAwningTransom = False And (bIsFrenchCsmt = False Or (bIsFrenchCsmt = True And bIsFrenchCSpricedAsCS = True)) Then
             If (bIsMultiwideCsmt = False Or bIsFrenchCsmt = True Or bIsCasementBay = True Or bIsCasementBow = True Or bIsAwning = True) And Not (bIsOversizedCsPricedAsPicture = True And sCSAWBayModel = "S") Then
-                sScreenPrice = CustomValue("ReturnScreenPriceByFormula", oCommon, oGlassUnit)
+                sngScreenPrice = CustomValue("ReturnScreenPriceByFormula", oCommon, oGlassUnit)
                 If bIsCasement = True Or bIsCasementBay = True Or bIsCasementBow = True Then
                     ' Every branch sets the multiplier to 1 except this one. A multiwide casement
                     ' that is neither bay nor bow keeps 0 unless Number Wide is exactly 1. Because

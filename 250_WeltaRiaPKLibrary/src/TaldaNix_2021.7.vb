@@ -22,6 +22,7 @@ Partial Public Class TaldaNix_2021
 
 
         Dim ExtraVentScreeCost As Single
+        Dim ReturnCode As PricingReturnCodes
         Dim ExtraVentWidth As Single
 
         Dim casementFrigText As String
@@ -99,7 +100,7 @@ Partial Public Class TaldaNix_2021
 
                 Else
                     If Not bIsFormulaBased Then
-                        ExtraVentScreeCost = DataAccess.LookupPricingDim("ScreenPricesCS 2017", "0", oWindow.Width, oWindow.Height, , PriceBookID)
+                        ExtraVentScreeCost = DataAccess.LookupPricingDim("ScreenPricesCS 2017", "0", oWindow.Width, oWindow.Height, ReturnCode, PriceBookID)
                     Else
                         ExtraVentScreeCost = CSSharedFunctions.CustomValue("ReturnScreenPriceByFormula", oCommon, oWindow)
                     End If
@@ -131,6 +132,7 @@ Partial Public Class TaldaNix_2021
     Private Function ExtraStatScreenDeduct(ByVal oCommon As VSACommon, ByVal oWindow As Window) As Single
 
         Dim ExtraStatScreen As Single
+        Dim ReturnCode As PricingReturnCodes
 
         Dim topWindow As Window
         Dim bIsAwning As Boolean
@@ -254,7 +256,7 @@ Partial Public Class TaldaNix_2021
                         'note the 0 is for the shape type so the squares this needs to be adjustable 
                         '  because we will encounter many different sizes.
                         If Not bIsFormulaBased Then
-                            BuyoutStatScreen = DataAccess.LookupPricingDim("ScreenPricesCS 2017", "0", oWindow.Width, oWindow.Height, , PriceBookID)
+                            BuyoutStatScreen = DataAccess.LookupPricingDim("ScreenPricesCS 2017", "0", oWindow.Width, oWindow.Height, ReturnCode, PriceBookID)
                             ExtraStatScreen = BuyoutStatScreen
                         Else
                             BuyoutStatScreen = CSSharedFunctions.CustomValue("ReturnScreenPriceByFormula", oCommon, oWindow)
@@ -305,7 +307,7 @@ Partial Public Class TaldaNix_2021
                         'note the 0 is for the shape type so the squares this needs to be adjustable 
                         '  because we will encounter many different sizes.
                         If Not bIsFormulaBased Then
-                            BuyoutStatScreen = DataAccess.LookupPricingDim("ScreenPricesAW 2017", "0", oWindow.Width, oWindow.Height, , PriceBookID)
+                            BuyoutStatScreen = DataAccess.LookupPricingDim("ScreenPricesAW 2017", "0", oWindow.Width, oWindow.Height, ReturnCode, PriceBookID)
                             ExtraStatScreen = BuyoutStatScreen
                         Else
                             BuyoutStatScreen = CSSharedFunctions.CustomValue("ReturnScreenPriceByFormula", oCommon, oWindow)
@@ -347,7 +349,7 @@ Partial Public Class TaldaNix_2021
 
                     ExtraStatScreen = BuyoutStatScreen
                 Else
-                    BuyoutStatScreen = DataAccess.LookupPricingDim("ScreenPricesInswingCasement 2017", "0", oWindow.Width, oWindow.Height, , PriceBookID)
+                    BuyoutStatScreen = DataAccess.LookupPricingDim("ScreenPricesInswingCasement 2017", "0", oWindow.Width, oWindow.Height, ReturnCode, PriceBookID)
                     ExtraStatScreen = BuyoutStatScreen
                 End If
 
@@ -362,7 +364,7 @@ Partial Public Class TaldaNix_2021
 
                     ExtraStatScreen = BuyoutStatScreen
                 Else
-                    BuyoutStatScreen = DataAccess.LookupPricingDim("ScreenPricesInswingFrenchCasement 2017", "0", oWindow.Width, oWindow.Height, , PriceBookID)
+                    BuyoutStatScreen = DataAccess.LookupPricingDim("ScreenPricesInswingFrenchCasement 2017", "0", oWindow.Width, oWindow.Height, ReturnCode, PriceBookID)
                     ExtraStatScreen = BuyoutStatScreen
                 End If
 
@@ -388,7 +390,7 @@ Partial Public Class TaldaNix_2021
 
                 Else
                     If Not bIsFormulaBased Then
-                        ProcessArea = DataAccess.LookupPricingDim("ScreenPricesCS 2017", "0", oWindow.Width, oWindow.Height, , PriceBookID)
+                        ProcessArea = DataAccess.LookupPricingDim("ScreenPricesCS 2017", "0", oWindow.Width, oWindow.Height, ReturnCode, PriceBookID)
                     Else
                         ProcessArea = CSSharedFunctions.CustomValue("ReturnScreenPriceByFormula", oCommon, oWindow)
                     End If
@@ -420,7 +422,7 @@ Partial Public Class TaldaNix_2021
 
                 Else
                     If Not bIsFormulaBased Then
-                        ProcessArea = DataAccess.LookupPricingDim("ScreenPricesCS 2017", "0", oWindow.Width, oWindow.Height, , PriceBookID)
+                        ProcessArea = DataAccess.LookupPricingDim("ScreenPricesCS 2017", "0", oWindow.Width, oWindow.Height, ReturnCode, PriceBookID)
                     Else
                         ProcessArea = CSSharedFunctions.CustomValue("ReturnScreenPriceByFormula", oCommon, oWindow)
                     End If
@@ -442,7 +444,7 @@ Partial Public Class TaldaNix_2021
 
                 Else
                     If Not bIsFormulaBased Then
-                        ProcessArea = DataAccess.LookupPricingDim("ScreenPricesCS 2017", "0", oWindow.Width, oWindow.Height, , PriceBookID)
+                        ProcessArea = DataAccess.LookupPricingDim("ScreenPricesCS 2017", "0", oWindow.Width, oWindow.Height, ReturnCode, PriceBookID)
                     Else
                         ProcessArea = CSSharedFunctions.CustomValue("ReturnScreenPriceByFormula", oCommon, oWindow)
                     End If
@@ -467,7 +469,7 @@ Partial Public Class TaldaNix_2021
 
                 Else
                     If Not bIsFormulaBased Then
-                        ProcessArea = DataAccess.LookupPricingDim("ScreenPricesCS 2017", "0", oWindow.Width, oWindow.Height, , PriceBookID)
+                        ProcessArea = DataAccess.LookupPricingDim("ScreenPricesCS 2017", "0", oWindow.Width, oWindow.Height, ReturnCode, PriceBookID)
                     Else
                         ProcessArea = CSSharedFunctions.CustomValue("ReturnScreenPriceByFormula", oCommon, oWindow)
                     End If

@@ -35,4 +35,33 @@ Public Class PricingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ExtraVentScreensArePricedOnlyOnAMultiWidesFirstUnitSoALoneCasementHasNone()
+        Dim pricing As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1015", "TaldaNix_2021", 0)
+        Dim unit As New Window
+        Dim asUnit As AWindow = unit
+        Dim windowset As New Windowset With {.Name = "Casement", .DisplayName = "Casement"}
+        windowset.Windows.Add(unit)
+        asUnit.ParentWindowset = windowset
+        asUnit.SeriesName = "Classic Series"
+        asUnit.SubUnitName = "Unit"
+        asUnit.ShortDescription = "Casement"
+        asUnit.Width = 29
+        asUnit.Height = 58.5
+        asUnit.PropertyBag = New System.Collections.Hashtable
+        asUnit.Dimensions = New DimensionList
+        Dim tree As New System.Data.DataTable
+        tree.Columns.Add("NAME")
+        tree.Columns.Add("PARENT", GetType(Integer))
+        tree.Rows.Add("Casement", 0)
+        ' The library's query cache holds the unit's product tree node (see WindowDimensionLogicTests).
+        asUnit.LibraryObject = New VSALibrary With {.PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+
+        ' Run by name, as the library runs its pricing's custom values.
+        Dim args() As Object = {"ReturnExtraVentScreenAdd", New VSACommon, unit, False}
+
+        Assert.Equal(0F, pricing.GetType().GetMethod("CustomValue").Invoke(pricing, args))
+        Assert.True(args(3))
+    End Sub
+
 End Class
