@@ -565,6 +565,8 @@ namespace TormeVex
         ModelDefined,
         CatalogConfigurator,
         Electrical,
+        ManufacturedPart,
+        TableTopChassis,
     }
 
     public enum ContactShippingRequiredField

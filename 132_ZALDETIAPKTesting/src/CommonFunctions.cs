@@ -155,7 +155,7 @@ namespace ZALDETIA.PKTesting
 		{
 			// Brand and version checks are switched off so that a tester can load any brand of the
 			// exact PK version asked for, not the latest one.
-			return new CallConfigurator(versionInfo, appObject, null, quote)
+			return new CallConfigurator(versionInfo, appObject, null, quote, null)
 				{ UseLatestPK = false, RespectBrandVersionFilteringRule = false, SkipUserBrandAccessChecks = true, ParentWindowHandle = ParentWindowHandle };
 		}
 
@@ -865,7 +865,7 @@ namespace ZALDETIA.PKTesting
 			appObject.User.ConfiguratorSecurityXML = appObject.DataAccess.GetUserClientSecurity(clientId);
 
 			//parse it as a line item...
-			if ((configurator.ConfiguratorType == ConfiguratorTypes.Parts) || (configurator.ConfiguratorType == ConfiguratorTypes.ManufacturedPart) || (configurator.ConfiguratorType == ConfiguratorTypes.TableTopChassis))
+			if (((ConfiguratorTypes)configurator.ConfiguratorType == ConfiguratorTypes.Part) || ((ConfiguratorTypes)configurator.ConfiguratorType == ConfiguratorTypes.ManufacturedPart) || ((ConfiguratorTypes)configurator.ConfiguratorType == ConfiguratorTypes.TableTopChassis))
 			{
 				var line = new clsLineItem();
 				line.ProductCode = test.ProductCode;

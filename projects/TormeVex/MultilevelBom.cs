@@ -7,7 +7,7 @@ namespace TormeVex
     /// its own parts are in Parts, and Value is how many of it its parent uses.
     /// </summary>
     [Serializable]
-    public class MultilevelBom : ZALDETIAArrayList
+    public partial class MultilevelBom : ZALDETIAArrayList
     {
         public MultilevelBom()
         {

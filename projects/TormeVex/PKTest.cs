@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex
 {
-    public class PKTest
+    public partial class PKTest
     {
         public double DealerPrice { get; set; }
         public PKTestPriceModList DealerDiscounts { get; set; }
