@@ -17,7 +17,7 @@ using ZALDETIA.Configurator.Workstep;
 using TormeVex;
 using TormeVex.Quotation;
 using ZALDETIA.Errorhandler;
-using WPD = WeltaRia;
+using WPD = TormeVex;
 using ValmeVoTypes;
 
 namespace ValmeVo.ViewModels
@@ -786,10 +786,10 @@ namespace ValmeVo.ViewModels
                                                                           ref lineItemMaster,
                                                                           ref  defaultCallSizeDisplayWidthName,
                                                                           ref  defaultCallSizeDisplayHeightName,
-                                                                          ref productCode, ref productName,
+                                                                          out productCode, out productName,
                                                                           out globalChangesResults,
                                                                           out sqlMsg,
-                                                                          out nomenclaturePKTestResultData, true);
+                                                                          ref nomenclaturePKTestResultData, true);
            
             if (newLineItemMaster)
             {
@@ -905,7 +905,7 @@ namespace ValmeVo.ViewModels
                                                                                  ref lineItemMaster,
                                                                                  ref frameWidth, ref frameHeight,
                                                                                  out globalChangeResults,
-                                                                                 out sqlMsg, out nomenclaturePKTestResultData, false);
+                                                                                 out sqlMsg, ref nomenclaturePKTestResultData, false);
             if (newLineItemMaster)
             {
                 string lineItemMasterLimitations = lineItemMaster.GetAllLimitations();
