@@ -566,6 +566,8 @@ namespace TormeVex
         CatalogConfigurator,
         Electrical,
         DesignPak,
+        ManufacturedPart,
+        TableTopChassis,
     }
 
     public enum ContactShippingRequiredField
