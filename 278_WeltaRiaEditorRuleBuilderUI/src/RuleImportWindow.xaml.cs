@@ -7,7 +7,7 @@ using Microsoft.Win32;
 
 namespace WeltaRiaEditor.RuleBuilder.UI
 {
-	internal partial class RuleImportWindow : Window
+	internal partial class RuleImportWindow : System.Windows.Window
 	{
 		public RuleImportWindow()
 		{

@@ -1,10 +1,8 @@
 // Namespaces that 278's files import and that no built project declares: nothing in these files
 // is taken from them, so they stand empty, as the using lines need.
-namespace CommonLibrary.NFRCFields { }
 namespace WeltaRiaEditor.Application { }
 namespace WeltaRiaEditor.ChangeControl { }
 namespace WeltaRiaEditor.Common { }
-namespace WeltaRiaEditor.CommonLibrary { }
 namespace WeltaRiaEditor.CommonUI { }
 namespace WeltaRiaEditor.PKToolsApplicationObject { }
 namespace WeltaRiaEditor.PKToolsBusinessLogic.OdbcObjects { }
@@ -33,3 +31,7 @@ namespace ZALDETIA.PKToolsBusinessLogic { }
 namespace ZALDETIA.PKToolsDataAccess { }
 namespace ZALDETIA.PKToolsForms { }
 namespace ZALDETIA.RuleBuilder { }
+namespace WeltaRiaEditor.RuleBuilder.Core.BomRuleControls.BomRuleObjects { }
+namespace WeltaRiaEditor.RuleBuilder.Core.BomRuleControls.BomRuleActions { }
+namespace WeltaRiaEditor.EditorClassLibrary { }
+namespace EditorClassLibrary { }

@@ -6,7 +6,6 @@ using System.ComponentModel;
 using WeltaRiaEditor.EditorClassLibrary;
 using WeltaRiaEditor.PKToolsApplicationObject;
 using WeltaRiaEditor.PKToolsBusinessLogic.OdbcObjects;
-using WeltaRiaEditor.CommonLibrary.OdbcObjects;
 using WeltaRiaEditor.RuleBuilder.Core;
 using WeltaRiaEditor.RuleBuilder.Core.BomRuleControls.BomRuleObjects;
 using WeltaRiaEditor.RuleBuilder.Core.BomRuleControls.BomRuleActions;
