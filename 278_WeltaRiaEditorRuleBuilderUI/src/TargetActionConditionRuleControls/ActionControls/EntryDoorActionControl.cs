@@ -67,7 +67,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
 
       switch (SourceRuleDef.RuleType)
       {
-        case SimpleRuleTypes.EntryDoor:
+        case SimpleRuleTypes.EntryDoorGlassImageLocation:
           {
             if (!this.radFrontOfSlab.Checked && !this.radBehindSlab.Checked)
             {
@@ -76,7 +76,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             }
             break;
           }
-        case SimpleRuleTypes.SetEntryDoorGroup:
+        case SimpleRuleTypes.SwitchEntryDoorGroup:
           {
             if (this.cbxEntryDoorGroups.SelectedValue == null)
             {
@@ -99,7 +99,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
       {
         switch (SourceRuleDef.RuleType)
         {
-          case SimpleRuleTypes.EntryDoor:
+          case SimpleRuleTypes.EntryDoorGlassImageLocation:
             {
               switch (oEntryDoorRuleAction.GlassLocation)
               {
@@ -116,7 +116,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
               }
               break;
             }
-          case SimpleRuleTypes.SetEntryDoorGroup:
+          case SimpleRuleTypes.SwitchEntryDoorGroup:
             {
               // Selection is by group ID (ValueMember). If the ID is not in the bound list, the
               // selection does not match any item.
@@ -139,7 +139,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
 
       switch (SourceRuleDef.RuleType)
       {
-        case SimpleRuleTypes.EntryDoor:
+        case SimpleRuleTypes.EntryDoorGlassImageLocation:
           {
             if (this.radBehindSlab.Checked)
             {
@@ -151,7 +151,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             }
             break;
           }
-        case SimpleRuleTypes.SetEntryDoorGroup:
+        case SimpleRuleTypes.SwitchEntryDoorGroup:
           {
             if (this.cbxEntryDoorGroups.SelectedValue != null)
             {

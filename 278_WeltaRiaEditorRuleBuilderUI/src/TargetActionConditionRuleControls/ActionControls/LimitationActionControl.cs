@@ -348,7 +348,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                 oCurrentSelectedLookup = (string)this.cboLookup.SelectedValue;
             }
 
-            foreach (KeyValuePair<string, string> oKVPair in this._dataAccess.GetRuleLookupTables(RuleLookupUseTypes.Action))
+            foreach (KeyValuePair<string, string> oKVPair in this._dataAccess.GetRuleLookupTables(RuleLookupUseTypes.Limitations))
             {
                 this.AvailableLookups.Add(oKVPair);
 

@@ -116,7 +116,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             // The cast is taken before the rule type is checked, so on a matching type it is
             // assumed to be a SetParametricDrawingRuleAction.
             SetParametricDrawingRuleAction realAction = SourceRuleDef.ActionInformation as SetParametricDrawingRuleAction;
-            if (SourceRuleDef.RuleType == SimpleRuleTypes.Action_ChangeDrawingParametric)
+            if (SourceRuleDef.RuleType == SimpleRuleTypes.SwitchDrawingParametric)
             {
                 // A non-zero function ID means the rule uses a custom function; zero means a
                 // standard parametric value.
@@ -172,7 +172,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             
 
             SetParametricDrawingRuleAction realAction = SourceRuleDef.ActionInformation as SetParametricDrawingRuleAction;
-            if (SourceRuleDef.RuleType == SimpleRuleTypes.Action_ChangeDrawingParametric)
+            if (SourceRuleDef.RuleType == SimpleRuleTypes.SwitchDrawingParametric)
             {
                 if (optCustomFunction.Checked)
                 {
