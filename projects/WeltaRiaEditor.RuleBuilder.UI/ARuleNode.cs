@@ -1,0 +1,45 @@
+using System.Collections.Generic;
+using System.Collections.ObjectModel;
+
+namespace WeltaRiaEditor.RuleBuilder.UI
+{
+    /// <summary>
+    /// A rule or rule group in the rule view's tree (RVPKRule is the PK tools' one): its identity,
+    /// order and parent group, the columns it shows, and the view state the tree keeps.
+    /// </summary>
+    public abstract class ARuleNode : IMultiSelectable
+    {
+        public abstract string Name { get; set; }
+        public abstract int ID { get; set; }
+        public abstract int? RuleListID { get; set; }
+        public abstract int Order { get; set; }
+        public abstract int ParentGroupID { get; set; }
+        public abstract SimpleRuleTypes RuleType { get; set; }
+        public abstract int Height { get; }
+        public abstract List<string> Values { get; set; }
+        public abstract string Description { get; }
+        public abstract bool MatchesFilterString(string FilterString);
+
+        public bool IsGroup { get; set; }
+        public bool IsEmptyGroup { get; set; }
+        public bool HasErrors { get; set; }
+        /// <summary>The node's place in the collection's list of groups or of rules.</summary>
+        public int RuleIndex { get; set; }
+        public ObservableCollection<ARuleNode> ChildRules { get; set; }
+        public ARuleNode NodeParent { get; set; }
+        public bool IsSelected { get; set; }
+        public bool IsExpanded { get; set; }
+        public bool MultiSelected { get; set; }
+
+        /// <summary>
+        /// Where a stored description without a split point turns from the action to its
+        /// conditions: the start of its first " for " (the conditions' text begins "for ... units
+        /// where"), else its end, all action.
+        /// </summary>
+        protected static int GetSplitPoint(string description)
+        {
+            int index = description.IndexOf(" for ", System.StringComparison.Ordinal);
+            return index < 0 ? description.Length : index + 1;
+        }
+    }
+}
