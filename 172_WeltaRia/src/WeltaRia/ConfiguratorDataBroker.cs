@@ -1,4 +1,5 @@
-using ZALDETIA.ApplicationQuery.Broker;
+using ApplicationQuery.Broker;
+using WeltaRia.Data;
 using System;
 using System.Collections.Generic;
 using System.Linq;

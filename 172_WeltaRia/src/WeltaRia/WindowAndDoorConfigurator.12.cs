@@ -38,7 +38,7 @@ namespace WeltaRia
     /// overall interface object for the configurator.
     /// </summary>
 
-    public partial class WindowAndDoorConfigurator : MarshalByRefObject, IABTestConsumer, IABTestConsumerInAppDomain, IConfigurator.IConfigurator, IWindowAndDoorConfigurator, IConfiguratorNoDomain
+    public partial class WindowAndDoorConfigurator : MarshalByRefObject, IABTestConsumer, IABTestConsumerInAppDomain, IConfigurator, IWindowAndDoorConfigurator, IConfiguratorNoDomain
     {      
         /// <summary>
         /// calls the PK update routine, given the line item master from input

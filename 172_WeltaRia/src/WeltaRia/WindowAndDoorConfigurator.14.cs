@@ -8,7 +8,7 @@ using System.Security.Permissions;
 using System.Text;
 using System.Xml;
 
-using ApplicationObject;
+using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationConfiguration;
 using TormeVex;
 using TormeVex.Billing;

@@ -741,7 +741,7 @@ namespace WeltaRia
         /// <param name="nextHeightDisplayName">(existing window) the maximum height display name for current widow size
         /// that is still can be CONFIGURED be manufacturing.  This number can be lower than the size we just calculated.</param>
         public bool NewLineItemMasterFromStandardSize(int windowsetID, TormeVex.GlobalChangeList attributes,
-            ref ZALDETIA.
+            ref
     CommonLibrary.Quotation.clsLineItemMaster lim, ref string widthDisplayName, ref string heightDisplayName,
             ref string nextWidthDisplayName,
             ref string nextHeightDisplayName, out GlobalChangesResultInfoList Results) {
@@ -1010,7 +1010,7 @@ namespace WeltaRia
         /// </param>
         /// <param name="lim">the lim we make for this wg</param>
         public bool NewLineItemMasterFromFrameSize(int windowsetID, TormeVex.GlobalChangeList attributes,
-            ref ZALDETIA.
+            ref
     CommonLibrary.Quotation.clsLineItemMaster lim,
             //comp-to-nonmanaged compatibility
             ref float frameWidth,

@@ -30,7 +30,7 @@ using WeltaRia.BusinessLogic.WindowAndDoorConfigurator;
 using WeltaRia.BusinessLogic;
 using WeltaRia.BusinessLogic.AutoDimension;
 
-using ApplicationConfig = WeltaRia.Data.AppConfig.ParadigmPlusAppConfig;
+using ApplicationConfig = WeltaRia.ParadigmPlusAppConfig;
 using ZALDETIA.ConfiguratorInterface.Convertors.Entity.ClassData;
 
 using EntityWindowsetConstants = ZALDETIA.Data.WindowAndDoorApp.Misc.DTOEntityConverter.WindowsetConstants; 

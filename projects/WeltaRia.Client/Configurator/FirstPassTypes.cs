@@ -1,0 +1,108 @@
+// Types that 172's configurator names in its member signatures and no part holds, written from those
+// signatures (first pass); their members come with the bodies that call them.
+using System.Collections.Generic;
+
+namespace WeltaRia
+{
+    /// <summary>A unit's name/value pairs imported from the unit configuration data (CreateWindowGroupFromImportData).</summary>
+    public class FENMEROImport
+    {
+    }
+
+    /// <summary>The log an import of units writes to.</summary>
+    public class FENMEROUnitImportLog
+    {
+    }
+
+    /// <summary>A series of window sets, as global series changes read it (GetTargetWSID).</summary>
+    public class Series
+    {
+    }
+
+    /// <summary>The series a global series change looks in.</summary>
+    public class SeriesList : List<Series>
+    {
+    }
+
+    /// <summary>The unit type a stained glass unit takes when it chooses a new shape (OnChooseNewShapeForSG).</summary>
+    public enum SGUnitTypeOption
+    {
+    }
+}
+
+namespace WeltaRia.CommonPLLogic
+{
+    /// <summary>The stained glass a window holds (DisplaySGBOM casts a window's StainedGlassObj to it).</summary>
+    public class StainedGlass
+    {
+    }
+}
+
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>The questions of a product list across brands (LoadAndFilterProductList).</summary>
+    public class MultiBrandProductListQuestionList
+    {
+    }
+
+    /// <summary>A tile of a product list across brands.</summary>
+    public class MultiBrandProductListTile
+    {
+    }
+
+    /// <summary>An answer chosen on a product list.</summary>
+    public class ProductListSelectedAnswer
+    {
+    }
+}
+
+namespace TormeVex
+{
+    /// <summary>The e-mail messages of a configuration, one list per mull window group (EmailMessagesNoDomain).</summary>
+    public class EmailMessageGroup
+    {
+    }
+}
+
+namespace TormeVex.ABTesting
+{
+    /// <summary>Tells which A/B test action codes are active (ABTestStateForDataAccess).</summary>
+    public class ABTestEvaluator
+    {
+    }
+}
+
+namespace ApplicationQuery.Broker
+{
+    /// <summary>A value a query broker answers.</summary>
+    public class QueryFieldValue
+    {
+    }
+
+    /// <summary>The tree of results a context query answers.</summary>
+    public class ContextQueryResultTree
+    {
+    }
+
+    /// <summary>A broker that answers single-value and context queries (the configurator's data broker derives from it).</summary>
+    public abstract class AQueryBroker
+    {
+        public abstract QueryFieldValue RequestData(SingleValueQuery request, ContextQueryResultTree contextTree);
+        public abstract ContextQueryResultTree RequestData(ContextQuery request, ContextQueryResultTree contextTree);
+    }
+
+    /// <summary>A query for one value.</summary>
+    public class SingleValueQuery
+    {
+    }
+
+    /// <summary>A query over a context.</summary>
+    public class ContextQuery
+    {
+    }
+
+    /// <summary>The configurator's cache of query results.</summary>
+    public class Net4Cache<T>
+    {
+    }
+}
