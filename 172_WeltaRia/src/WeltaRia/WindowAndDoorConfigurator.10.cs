@@ -642,12 +642,12 @@ namespace WeltaRia
             {
                 AssessmentWindowGroup = (AWindowGroup)selectedDataAccess.GetWindowGroupStandardObject();
                 AssessmentWindowSet = null;
-                AddFormBusinessLogic oBusinessLogic = new AddFormBusinessLogic(m_dctDataAccess, m_ConfigAppObject);
+                AddFormBusinessLogic oBusinessLogic = new AddFormBusinessLogic(m_dctDataAccess, m_ConfigAppObject, false);
                 AssessmentWindowSet =
-                    oBusinessLogic.RetrieveChosenWindowsetObject(assessmentProduct.WSID, selectedDataAccess.CurrentBrandID, AssessmentWindowGroup, false);
+                    oBusinessLogic.RetrieveChosenWindowsetObject(assessmentProduct.WSID, selectedDataAccess.CurrentBrandID, AssessmentWindowGroup, false, false);
 
-                oBusinessLogic.RunLogicForWindowSetAdd(ref errorOccured, ref AssessmentWindowGroup, AssessmentWindowSet,
-                    EUnitType.WindowSet, null, Guid.Empty);
+                oBusinessLogic.RunLogicForWindowSetAdd(out errorOccured, ref AssessmentWindowGroup, AssessmentWindowSet,
+                    EUnitType.WindowSet, null, Guid.Empty, null);
                 oBusinessLogic.PerformMullValidation(AssessmentWindowGroup, AssessmentWindowSet);
             }
             else if (assessmentProduct != null)

@@ -9,7 +9,7 @@ using ZALDETIA.User;
 namespace WeltaRia.BusinessLogic
 {
     /// <summary>The business logic of a configurator's DEC mode (the questions, drawing and mulling of a product once chosen).</summary>
-    public class BusinessLogicDEC
+    public partial class BusinessLogicDEC
     {
         public BusinessLogicDEC(ConfiguratorAppObject appObject, bool skipDBFieldUpdateCheck)
         {
