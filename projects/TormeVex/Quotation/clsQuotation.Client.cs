@@ -6,8 +6,10 @@ namespace TormeVex.Quotation
     /// <summary>The members the quoting client (ParadigmPlus) and its quote operations use.</summary>
     public partial class clsQuotation
     {
+        /// <summary>A new quote, with an empty header (132's GetQuote fills it).</summary>
         public clsQuotation()
         {
+            QuoteHeader = new clsQuoteHeader();
         }
 
         /// <summary>A quote worked on by the user and machine of the tag.</summary>
