@@ -9,6 +9,7 @@ namespace WeltaRia
         LOCATION_OUTSIDE,
         Library,
         NonLibrary,
-        Opposite
+        Opposite,
+        Inline
     }
 }

@@ -1,7 +1,7 @@
 namespace TormeVex.ConfiguratorAndEditor
 {
     /// <summary>A tag of a product tree node that the user's security hides.</summary>
-    public class TreeTag
+    public partial class TreeTag
     {
 
         public string Name { get; set; }

@@ -152,5 +152,8 @@ namespace TormeVex.ProductGroups
         HorizMullOption,
         VertMullOption,
         MullValue,
+        AccessoryDimAnswer,
+        AttributeValue,
+        WrapQuestionLaneProducts,
     }
 }

@@ -9,5 +9,15 @@ namespace TormeVex.ProductGroups
         ProductGroup = Normal,
         Pricing = DateRange,
         AssetPriceIncreases = BuiltProduct + 1,
+        All,
+        AllProducts,
+        Null,
+        Product,
+        ByName,
+        Installation,
+        HardwareProductGroup,
+        ProductGroupTypeBuildCodesOnly,
+        QuestionLanes,
+        Model,
     }
 }

@@ -1,0 +1,47 @@
+namespace WeltaRiaEditor
+{
+    /// <summary>The editor screens' own texts (239 reads them as WeltaRiaEditor.Strings; no part holds them).</summary>
+    internal static class Strings
+    {
+        private static global::System.Resources.ResourceManager resourceMan;
+
+        internal static global::System.Resources.ResourceManager ResourceManager
+        {
+            get
+            {
+                if (resourceMan == null)
+                    resourceMan = new global::System.Resources.ResourceManager("WeltaRiaEditor.Resources.Strings", typeof(Strings).Assembly);
+                return resourceMan;
+            }
+        }
+
+        private static string Get(string name) { return ResourceManager.GetString(name); }
+
+        internal static string AreYouSureYouWantToDelete { get { return Get("AreYouSureYouWantToDelete"); } }
+        internal static string BackendNameAlreadyExist { get { return Get("BackendNameAlreadyExist"); } }
+        internal static string BackendNameExceededCharLimit { get { return Get("BackendNameExceededCharLimit"); } }
+        internal static string BackendNameRequired { get { return Get("BackendNameRequired"); } }
+        internal static string CannotSaveInvalidData { get { return Get("CannotSaveInvalidData"); } }
+        internal static string DisplayNameRequired { get { return Get("DisplayNameRequired"); } }
+        internal static string DoYouWantToSave { get { return Get("DoYouWantToSave"); } }
+        internal static string EnterNumberForBarThicknessField { get { return Get("EnterNumberForBarThicknessField"); } }
+        internal static string EnterNumberForExteriorGrilleOffestField { get { return Get("EnterNumberForExteriorGrilleOffestField"); } }
+        internal static string EnterNumberForInteriorGrilleOffestField { get { return Get("EnterNumberForInteriorGrilleOffestField"); } }
+        internal static string EnterNumberForInternalGrilleOffestField { get { return Get("EnterNumberForInternalGrilleOffestField"); } }
+        internal static string EnterNumberForLitespeedHeadOffestField { get { return Get("EnterNumberForLitespeedHeadOffestField"); } }
+        internal static string EnterNumberForLitespeedSideOffestField { get { return Get("EnterNumberForLitespeedSideOffestField"); } }
+        internal static string EnterNumberForMinimumDistanceField { get { return Get("EnterNumberForMinimumDistanceField"); } }
+        internal static string EnterValueForIntegerID { get { return Get("EnterValueForIntegerID"); } }
+        internal static string EnterValueForLeadTimeField { get { return Get("EnterValueForLeadTimeField"); } }
+        internal static string EnterValueForOrderField { get { return Get("EnterValueForOrderField"); } }
+        internal static string ErrorSavingProductGroup { get { return Get("ErrorSavingProductGroup"); } }
+        internal static string FloatValueMustBeNumerical { get { return Get("FloatValueMustBeNumerical"); } }
+        internal static string OneOfTheDropDownControlsHasAnInvalidSelection { get { return Get("OneOfTheDropDownControlsHasAnInvalidSelection"); } }
+        internal static string SaveSucceeded { get { return Get("SaveSucceeded"); } }
+        internal static string StringValueIsTooLong { get { return Get("StringValueIsTooLong"); } }
+        internal static string TheNameIsRequired { get { return Get("TheNameIsRequired"); } }
+        internal static string TheNameIsTooLong { get { return Get("TheNameIsTooLong"); } }
+        internal static string ThisFieldIsRequired { get { return Get("ThisFieldIsRequired"); } }
+        internal static string ValueMustBeNumerical { get { return Get("ValueMustBeNumerical"); } }
+    }
+}
