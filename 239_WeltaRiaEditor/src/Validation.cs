@@ -12,7 +12,7 @@ namespace WeltaRiaEditor {
             if (txtName.Length == 0)
                 throw new Exception(WeltaRiaEditor.TemplatesLogicCore.Strings.TheNameIsRequired);
             else if (txtName.Length > 50)
-                throw new Exception(string.Format(WeltaRiaEditor.TemplatesLogicCore.Strings.TheNameIsTooLong, 50));
+                throw new Exception(string.Format(WeltaRiaEditor.TemplatesLogicCore.Strings.TheNameIsTooLong, "name", 50, txtName.Length));
         }
 
         public static void ValidateTxtBackendName(string txtBackendName)
@@ -34,7 +34,7 @@ namespace WeltaRiaEditor {
             if (txtName.Length == 0)
                 throw new Exception(WeltaRiaEditor.TemplatesLogicCore.Strings.TheNameIsRequired);
             else if (txtName.Length > 100)
-                throw new Exception(string.Format(WeltaRiaEditor.TemplatesLogicCore.Strings.TheNameIsTooLong, 100));
+                throw new Exception(string.Format(WeltaRiaEditor.TemplatesLogicCore.Strings.TheNameIsTooLong, "name", 100, txtName.Length));
         }
 
         /// <summary>
