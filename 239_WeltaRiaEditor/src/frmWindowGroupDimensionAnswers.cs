@@ -568,7 +568,7 @@ namespace WeltaRiaEditor
                     if (ValidateBeforeSave())
                     {
                         SaveDimensionAnswer();
-                        ReloadDimensionAnswers();
+                        LoadDimensionAnswers(currentAnswer.AnswerID);
                     }
                     else
                     {
@@ -708,7 +708,7 @@ namespace WeltaRiaEditor
             if (ValidateBeforeSave())
             {
                 SaveDimensionAnswer();
-                ReloadDimensionAnswers();
+                LoadDimensionAnswers(currentAnswer.AnswerID);
             }
             else
                 MessageBox.Show(this, Strings.CannotSaveInvalidData, this.Text, MessageBoxButtons.OK);
