@@ -242,6 +242,7 @@ namespace ZALDETIA.SchedulerNET
         Maintenance = 3,
         _Destination = 4,
         Location = Both,
+        Assembly = 5,
     }
 
     /// <summary>
@@ -387,6 +388,7 @@ namespace ZALDETIA.SchedulerNET
         InventoryRequest = ScanInventoryRequest,
         adSPEUpdateStatus = ScanWorkOrderAsComplete,
         adSPEPrintForm = ScanPrintLabel,
+        ScanRework = ScanReworkOrder,
     }
 
     public enum ScheduleControlSource

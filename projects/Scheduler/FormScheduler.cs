@@ -55,6 +55,7 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Bar Coding", "Unload Container", () => { FormScanUnloadContainer form = new FormScanUnloadContainer(); form.Initialize(m_oConfig, m_oDataAccess); return form; });
             AddScreen("Bar Coding", "Scan Work Order as Complete", () => { FormUpdateWorkOrderStatusRevised form = new FormUpdateWorkOrderStatusRevised { FormFromStatus = FormFrom.adFormCompleteWorkOrder }; form.Initialize(m_oDataAccess, m_oConfig, TormeVex.Scheduling.ScheduledStatus.ProductionComplete, m_oAppObject); return form; });
             AddScreen("Bar Coding", "Scan Print Label", () => { FormScanLabelReportRevised form = new FormScanLabelReportRevised(); form.Initialize(m_oDataAccess, m_oConfig, TormeVex.Scheduling.ScheduledStatus.ProductionComplete, m_oAppObject); return form; });
+            AddScreen("Bar Coding", "Rework", () => { FormReworkOrder form = new FormReworkOrder(); form.Initialize(m_oConfig, m_oAppObject, m_oDataAccess); return form; });
         }
 
         /// <summary>The entries, as "area/screen".</summary>

@@ -20,6 +20,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "CashDepositsDisplayNamePlural": CashDepositsDisplayNamePlural = sValue; break;
                 case "TaxExemptDisplayName": TaxExemptDisplayName = sValue; break;
                 case "MyFavoritesNameSingular": MyFavoritesNameSingular = sValue; break;
+                case "ShowAssemblyDescription": ShowAssemblyDescription = bValue; break;
             }
         }
     }

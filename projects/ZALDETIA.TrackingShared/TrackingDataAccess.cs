@@ -1,0 +1,118 @@
+using System;
+using System.Collections;
+using System.Data;
+using System.Data.SqlClient;
+using TormeVex.Scheduling;
+using ZALDETIA.User;
+
+namespace ZALDETIA.TrackingShared
+{
+    /// <summary>
+    /// The tracking screens' data access (no part holds it): work orders, assemblies and assembly
+    /// sequences read from the scheduler (FENMERO) database by stored procedures named after the
+    /// calls, with their values as parameters; rows fill the model by column name. Against no
+    /// server a call fails with the SqlException of its connection, which the caller reports.
+    /// </summary>
+    public class TrackingDataAccess
+    {
+        private readonly string m_sConnectionString;
+        private readonly int m_iCommandTimeOut;
+
+        public TrackingDataAccess(string ConnectionString, int ResolutionHeight, int ResolutionWidth, int CommandTimeOut, clsUser User, bool DealerSystem)
+        {
+            m_sConnectionString = ConnectionString ?? string.Empty;
+            m_iCommandTimeOut = CommandTimeOut;
+        }
+
+        public Assembly GetAssembly(int AssemblyID)
+        {
+            DataTable table = Query("GetAssembly", "@AssemblyID", AssemblyID);
+            return table.Rows.Count == 0 ? null : Fill(new Assembly(), table.Rows[0]);
+        }
+
+        /// <summary>The assembly sequence of the number, with its assembly; null when there is none.</summary>
+        public AssemblySequence GetAssemblySequenceNumBased(int SequenceNumber)
+        {
+            return ReadSequence(Query("GetAssemblySequenceNumBased", "@SequenceNumber", SequenceNumber));
+        }
+
+        /// <summary>The assembly sequence that holds the part of the sequence number; null when there is none.</summary>
+        public AssemblySequence GetAssemblyInstanceFromPartSequenceNumber(int PartSequenceNumber)
+        {
+            return ReadSequence(Query("GetAssemblyInstanceFromPartSequenceNumber", "@PartSequenceNumber", PartSequenceNumber));
+        }
+
+        public WorkOrder GetWorkOrderIDBased(int WorkOrderID)
+        {
+            return ReadWorkOrder(QuerySet("GetWorkOrderIDBased", "@WorkOrderID", WorkOrderID));
+        }
+
+        public WorkOrder GetWorkOrderNumBased(string WorkOrderNumber)
+        {
+            return ReadWorkOrder(QuerySet("GetWorkOrderNumBased", "@WorkOrderNumber", WorkOrderNumber.Trim()));
+        }
+
+        /// <summary>The work order of the first result set, its assemblies (as Assembly) from the second; null when there is none.</summary>
+        private static WorkOrder ReadWorkOrder(DataSet result)
+        {
+            if (result.Tables.Count == 0 || result.Tables[0].Rows.Count == 0)
+                return null;
+            WorkOrder order = Fill(new WorkOrder(), result.Tables[0].Rows[0]);
+            order.Assemblies = new ArrayList();
+            if (result.Tables.Count > 1)
+                foreach (DataRow row in result.Tables[1].Rows)
+                    order.Assemblies.Add(Fill(new Assembly(), row));
+            return order;
+        }
+
+        private static AssemblySequence ReadSequence(DataTable table)
+        {
+            if (table.Rows.Count == 0)
+                return null;
+            AssemblySequence sequence = Fill(new AssemblySequence(), table.Rows[0]);
+            sequence.Assembly = Fill(new Assembly(), table.Rows[0]);
+            return sequence;
+        }
+
+        private DataTable Query(string procedure, params object[] parameters)
+        {
+            DataSet result = QuerySet(procedure, parameters);
+            return result.Tables.Count > 0 ? result.Tables[0] : new DataTable();
+        }
+
+        private DataSet QuerySet(string procedure, params object[] parameters)
+        {
+            using (SqlConnection connection = new SqlConnection(m_sConnectionString))
+            {
+                connection.Open();
+                SqlCommand command = new SqlCommand(procedure, connection) { CommandType = CommandType.StoredProcedure, CommandTimeout = m_iCommandTimeOut };
+                for (int i = 0; i + 1 < parameters.Length; i += 2)
+                    command.Parameters.AddWithValue((string)parameters[i], parameters[i + 1] ?? DBNull.Value);
+                DataSet result = new DataSet();
+                new SqlDataAdapter(command).Fill(result);
+                return result;
+            }
+        }
+
+        /// <summary>Sets the item's writable properties from the row's columns of the same name (DBNull left out).</summary>
+        private static T Fill<T>(T item, DataRow row)
+        {
+            foreach (DataColumn column in row.Table.Columns)
+            {
+                System.Reflection.PropertyInfo property = typeof(T).GetProperty(column.ColumnName, System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.IgnoreCase);
+                if (property == null || !property.CanWrite || row.IsNull(column))
+                    continue;
+                Type target = property.PropertyType;
+                object value = row[column];
+                if (target.IsEnum)
+                    value = Enum.ToObject(target, Convert.ToInt64(value));
+                else if (target == typeof(Guid) && !(value is Guid))
+                    value = new Guid(value.ToString());
+                else if (!target.IsInstanceOfType(value))
+                    value = Convert.ChangeType(value, target, System.Globalization.CultureInfo.InvariantCulture);
+                property.SetValue(item, value, null);
+            }
+            return item;
+        }
+    }
+}
