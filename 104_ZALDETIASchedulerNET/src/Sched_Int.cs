@@ -389,6 +389,7 @@ namespace ZALDETIA.SchedulerNET
         adSPEUpdateStatus = ScanWorkOrderAsComplete,
         adSPEPrintForm = ScanPrintLabel,
         ScanRework = ScanReworkOrder,
+        RETURNED_UNIT_SCAN_MASK = ScanReceiveReturns,
     }
 
     public enum ScheduleControlSource

@@ -106,14 +106,14 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                                         {
                                             // The image is fetched only when the work order has
                                             // none.
-                                            if (string.IsNullOrEmpty(m_oWorkOrder.LineItemImage))
+                                            if (!m_oWorkOrder.LineItemImage)
                                             {
-                                                m_oWorkOrder.LineItemImage =
+                                                m_oWorkOrder.LineItemImage = !string.IsNullOrEmpty(
                                                     m_oBDA.GetImageForWorkOrder(m_oWorkOrder.LineItemID,
                                                                                 m_oBDA.SchedulerConfiguration.
                                                                                     ResolutionWidth,
                                                                                 m_oBDA.SchedulerConfiguration.
-                                                                                    ResolutionHeight);
+                                                                                    ResolutionHeight));
                                             }
 
                                             // With no linked record, m_oReturnData stays null and
@@ -259,7 +259,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 
             // Taken before UpdateAllLocation moves the order, so undo can put it back.
             oUndoData.OriginalLocation = m_oWorkOrder.Location;
-            oUndoData.WorkOrderID = m_oWorkOrder.WorkOrderID;
+            oUndoData.WorkOrderID = Convert.ToInt32(m_oWorkOrder.WorkOrderID);
             oUndoData.WorkOrderNumber = m_oWorkOrder.WorkOrderNumber;
             
             m_oReturnData.LineItemID = m_oWorkOrder.LineItemID;
@@ -268,7 +268,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
             ctlReturnDetails.UpdateReturnUnit(m_oReturnData, out sLocationCode);
 
             m_oBDA.SaveReturnedUnitInfo(m_oReturnData, ReturnedUnitSaveAction.WorkOrder);
-            m_oBDA.UpdateWorkOrderReturnedUnit(m_oWorkOrder.WorkOrderID, m_oReturnData.ReturnedUnitID);
+            m_oBDA.UpdateWorkOrderReturnedUnit(Convert.ToInt32(m_oWorkOrder.WorkOrderID), m_oReturnData.ReturnedUnitID);
             m_oBDA.UpdateAllLocation(m_oWorkOrder.WorkOrderNumber,
                                      (byte)WODestinationsEnum.WhereIAm,
                                      sLocationCode, String.Empty);
