@@ -242,6 +242,7 @@ namespace ZALDETIA.SchedulerNET
         Maintenance = 3,
         _Destination = 4,
         Location = Both,
+        Assembly = 5,
     }
 
     /// <summary>
@@ -387,6 +388,8 @@ namespace ZALDETIA.SchedulerNET
         InventoryRequest = ScanInventoryRequest,
         adSPEUpdateStatus = ScanWorkOrderAsComplete,
         adSPEPrintForm = ScanPrintLabel,
+        ScanRework = ScanReworkOrder,
+        RETURNED_UNIT_SCAN_MASK = ScanReceiveReturns,
     }
 
     public enum ScheduleControlSource
