@@ -138,7 +138,14 @@ namespace TormeVex
         FLOW,
         ABY_BOTH_STACK_W_FIRST,
         GUI,
-        Unanswered = UnAnswered
+        Unanswered = UnAnswered,
+        API,
+        ASSESSMENT_DUMMY,
+        Conversion,
+        PPConfigurator_APIInvokation,
+        SystemCommonLogic,
+        TQCustomerWithSalesMan,
+        UserInterface = User,
     }
 
     /// <summary>
@@ -191,7 +198,8 @@ namespace TormeVex
     public enum AssessmentTQSpecialColumnType
     {
         None = 0,
-        Dimensions = 1
+        Dimensions = 1,
+        NoSpecialColumns = None,
     }
 
     public enum AttributeDataType
@@ -468,6 +476,13 @@ namespace TormeVex
         Complete = 3,
         Incomplete = 4,
         Configured,
+        NotSet,
+        NotStarted,
+        NotConfigured,
+        Unconfigured,
+        InProgress,
+        Draft,
+        none = None,
     }
 
     public enum ConfiguratorClasses
@@ -568,6 +583,12 @@ namespace TormeVex
         DesignPak,
         ManufacturedPart,
         TableTopChassis,
+        NotSet,
+        Standard,
+        NewLoad,
+        ConfigureExisting,
+        SeldaVex,
+        WinDoor = WindowAndDoor,
     }
 
     public enum ContactShippingRequiredField
@@ -656,7 +677,9 @@ namespace TormeVex
         SQLCE,
         SqlServer,
         ODBC,
-        MySQL
+        MySQL,
+        Microsoft = OleDb,
+        Sqlite = SQLite,
     }
 
     public enum DealerClientType
@@ -904,7 +927,8 @@ namespace TormeVex
     public enum FrameMeasurementType
     {
         Width,
-        Height
+        Height,
+        WindowWidth = Width,
     }
 
     public enum GeneralYesNoChanges
@@ -941,7 +965,12 @@ namespace TormeVex
         SearchOptionNotAvailable = 19,
         NoSearchResults = 20,
         Canceled = 21,
-        ProductChangeFailed = 22
+        ProductChangeFailed = 22,
+        ERROR,
+        NoProductMatchesFoundMatchingChanges,
+        QuestionAnswerNotReflectedOnAllProducts,
+        TRIED_AND_PASSED_BUT_WAS_NOT_USED,
+        Success = Successful,
     };
     
     public enum HeldItemDeliveryMethods

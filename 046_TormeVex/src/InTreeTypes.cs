@@ -10,6 +10,7 @@ namespace TormeVex
         WindowSet = 2,
         TreeNode = 3,
         RetailProductCategory = 4,
-        SeriesFamily = 5
+        SeriesFamily = 5,
+        WINDOWSET = WindowSet,
     }
 }

@@ -22,6 +22,12 @@ namespace TormeVex
         None,
         Unknown,
         ChosenComponentsProduct,
+        Default,
+        Direct,
+        ChangedProduct,
+        PreviousRestore,
+        Use1to1Ratio,
+        DO_NOT_REBUILD_SCREENS,
     };
     #endregion
 }

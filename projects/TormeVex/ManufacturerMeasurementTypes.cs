@@ -10,5 +10,7 @@ namespace TormeVex
         United_States_Inches,
         English,
         InchModeStandard,
+        EnglishFraction,
+        Fraction,
     }
 }

@@ -6,5 +6,7 @@ namespace TormeVex
         Information = 0,
         Warning = 1,
         Error = 2,
+        Fatal,
+        pkFatal = Fatal,
     }
 }

@@ -18,6 +18,13 @@ namespace TormeVex
         Advantage,
         Attributes,
         ProductLine,
-        MullWindowGroup
+        MullWindowGroup,
+        Class_Math,
+        CombineText,
+        Constant,
+        Interface,
+        Part,
+        Text,
+        VSA,
     }
 }

@@ -15,6 +15,7 @@ namespace TormeVex
         Catalog = 32,
         CertifiedModCodes = 64,
         SQLToAccessDB = 128,
-        NFRCGroups = 256
+        NFRCGroups = 256,
+        USE = PK,
     }
 }

@@ -15,5 +15,7 @@ namespace TormeVex
         DON_T_STOP,
         FinishingStop,
         NoLongerAvailableAssociatedProductGroup,
+        NotStopped = NOSTOP,
+        Stop = StopHere,
     }
 }

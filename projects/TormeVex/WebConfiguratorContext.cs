@@ -18,5 +18,14 @@ namespace TormeVex
         Touch,
         TouchBraberenNomenclatureWebInterface,
         WebConfigurator,
+        CCW,
+        DesignPointEngineBasedConfigurator,
+        ImportUnit,
+        SecondMeasure,
+        TabletBrabeRen,
+        TouchQuoteForWindows,
+        View,
+        WebApi,
+        WebBrabeRen,
     }
 }

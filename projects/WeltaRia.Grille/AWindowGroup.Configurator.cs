@@ -56,5 +56,12 @@ namespace WeltaRia
             }
             return groups;
         }
+
+        /// <summary>Whether the line is ordered with screens (the configurator's caller tells it).</summary>
+        public bool ScreensRequired { get; set; }
+        /// <summary>The client's stock unit the group was configured from (the line's ClientSKUID).</summary>
+        public int ClientStockUnitID { get; set; }
+        /// <summary>The line item master the group is configured for.</summary>
+        public Guid LineItemMasterID { get; set; }
     }
 }

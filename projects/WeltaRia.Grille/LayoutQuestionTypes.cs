@@ -7,5 +7,9 @@ namespace WeltaRia
         Other,
         NumberWide,
         Look,
+        Basic,
+        SingleAnswer,
+        WidthOverHeight,
+        WinSize,
     }
 }

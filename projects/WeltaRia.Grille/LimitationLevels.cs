@@ -13,5 +13,8 @@ namespace WeltaRia
         DataMessage,
         Informational,
         None,
+        HardLimit = Hard,
+        Warning = SoftWarning,
+        Correction = AutoFix,
     }
 }

@@ -99,5 +99,7 @@ namespace WeltaRia
         SZ_CallHeight,
         SZ_CallWidth,
         SingleUnitMeasurement,
+        Height_Dim,
+        Width_Dim,
     }
 }

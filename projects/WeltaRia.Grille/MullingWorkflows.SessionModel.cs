@@ -6,6 +6,7 @@ namespace WeltaRia
         Standard,
         NoMulls,
         SideBySideStacking,
-        StainedGlass
+        StainedGlass,
+        OnlyStainedGlass = StainedGlass,
     }
 }

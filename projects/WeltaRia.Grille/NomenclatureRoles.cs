@@ -6,5 +6,6 @@ namespace WeltaRia.Data
         Catalog,
         BuildFromAssessment,
         Parent,
+        None,
     }
 }

@@ -162,5 +162,15 @@ namespace WeltaRia
         Comment,
         Hardcoded,
         Multichoice,
+        Standard,
+        BlankableDiscrete,
+        Numeric_Answers_With_Text_Input,
+        numeric = Numeric,
+        text = TEXT,
+        textbox = TextBox,
+        checkbox = CheckBox,
+        dropdown = DropDown,
+        multiple_choice = MultipleChoice,
+        single_choice = SingleChoice,
     }
 }

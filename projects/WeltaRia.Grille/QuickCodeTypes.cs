@@ -14,5 +14,9 @@ namespace WeltaRia
         QuickCode,
         FullyConfigured1,
         MyPreset,
+        SerializedWindow,
+        Simple,
+        Windowset,
+        WindowSetStandard2 = WindowSetStandards2,
     }
 }

@@ -212,6 +212,7 @@ namespace WeltaRia
         Vertical_Sash,
         Window,
         Windowset,
-        ufNormal
+        ufNormal,
+        none = None,
     }
 }

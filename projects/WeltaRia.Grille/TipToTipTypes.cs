@@ -64,6 +64,8 @@ namespace WeltaRia
         UpDown,
         VerticalMeetingEdge,
         WindowTipToTip,
-        NotSet
+        NotSet,
+        FrameToFrame,
+        NoTipToTip,
     }
 }

@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>The warranties a brand offers.</summary>
-    public class WarrantyList
+    public partial class WarrantyList
     {
     }
 }

@@ -19,6 +19,7 @@ namespace WeltaRia
         OldWay,
         NewGeneratedMethod,
         PKGenerated,
-        FENMERO
+        FENMERO,
+        DBDriven = Database,
     }
 }

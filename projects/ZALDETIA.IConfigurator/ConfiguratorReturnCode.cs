@@ -9,5 +9,15 @@ namespace WeltaRia
         Finished,
         Cancelled,
         Error,
+        UserClosed,
+        Switch,
+        DoLineItemMaster,
+        ReturnData,
+        FailureOrCanceled,
+        Accept = Finished,
+        Accepted = Finished,
+        Cancel = Cancelled,
+        Fail = Error,
+        SwitchConfigurators = Switch,
     }
 }

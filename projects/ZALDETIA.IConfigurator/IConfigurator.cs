@@ -31,7 +31,7 @@ namespace WeltaRia
         bool AllowPerformanceDataToBeWritten { get; set; }
         String AppConfig { set; }
         string AppIconImage { set; }
-        string ApplicationObjectSerialized { get; set; }
+        string ApplicationObjectSerialized { set; }
         bool ApplyGlobalChanges(ref String Params);
         bool ApplyGlobalChangesSeries(ref String Params);
         bool ApplyQuantityChange(ref string olom,float NewQuantity,ref string ErrorMessage);
@@ -111,7 +111,7 @@ namespace WeltaRia
         string PreferenceGroupsConfigurationXML { get; set; }
         PricingVersions PricingVersion { set; }
         String PrivatePath { get; set; }
-        string ProdNodeImageOverlayRepositorySerialized { get; set; }
+        string ProdNodeImageOverlayRepositorySerialized { set; }
         string QuoteSerialized { get; set; }
         bool ReadOnly { get; set; }
         PKTestingReconstructConfigurationOutput ReconstructConfiguration(string inputParamSerialized);
@@ -154,7 +154,7 @@ namespace WeltaRia
         bool AllowPerformanceDataToBeWritten { get; set; }
         ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration AppConfigNoDomain { set; }
         Icon AppIcon { set; }
-        ZALDETIA.ApplicationObject.clsApplicationObject ApplicationObject { get; set; }
+        ZALDETIA.ApplicationObject.clsApplicationObject ApplicationObject { set; }
         bool ApplyGlobalChanges(GlobalChangesParameters parameters);
         bool ApplyGlobalChangesSeries(GlobalChangesSeriesParameters Params);
         bool ApplyQuantityChange(ref TormeVex.Quotation.clsLineItemMaster lom, float NewQuantity, ref string ErrorMessage);
@@ -265,8 +265,8 @@ namespace WeltaRia
         PreferenceGroupList PreferenceGroupsConfiguration { get; set; }
         PricingVersions PricingVersion { set; }
         String PrivatePath { get; set; }
-        TormeVex.ProdNodeImageOverlayRepository ProdNodeImageOverlayRepository { get; set; }
-        AProgrammingPoints ProgrammingPoints { get; set; }
+        TormeVex.ProdNodeImageOverlayRepository ProdNodeImageOverlayRepository { set; }
+        AProgrammingPoints ProgrammingPoints { set; }
         clsQuotation QuoteNoDomain { get; set; }
         bool ReadOnly { get; set; }
         PKTestingReconstructConfigurationOutput ReconstructConfiguration(UpdateProductKnowledgeParams inputParam);
@@ -297,7 +297,7 @@ namespace WeltaRia
         clsUser UserObjNoDomain { get; set; }
         String UserXML { get; set; }
         bool ValidItemCode(string Code);
-        TormeVex.WarrantyList WarrantiesAvailable { get; set; }
+        WarrantyList WarrantiesAvailable { get; set; }
         TormeVex.WebConfiguratorContext WebContext { get; set; }
     }
 

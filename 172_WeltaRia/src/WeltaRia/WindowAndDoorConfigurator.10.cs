@@ -646,7 +646,7 @@ namespace WeltaRia
                 AssessmentWindowSet =
                     oBusinessLogic.RetrieveChosenWindowsetObject(assessmentProduct.WSID, selectedDataAccess.CurrentBrandID, AssessmentWindowGroup, false, false);
 
-                oBusinessLogic.RunLogicForWindowSetAdd(out errorOccured, ref AssessmentWindowGroup, AssessmentWindowSet,
+                oBusinessLogic.RunLogicForWindowSetAdd(out _, ref AssessmentWindowGroup, AssessmentWindowSet,
                     EUnitType.WindowSet, null, Guid.Empty, null);
                 oBusinessLogic.PerformMullValidation(AssessmentWindowGroup, AssessmentWindowSet);
             }

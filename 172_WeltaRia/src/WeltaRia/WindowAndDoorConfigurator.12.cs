@@ -771,7 +771,7 @@ namespace WeltaRia
 
             var bPerformMull = false;
             // New units are added as left-handed.
-            businessLogic.RunLogicForWindowSetAdd(ref bPerformMull, ref wg, oWindowsetObject, EUnitType.LeftHanded, null, Guid.Empty, null);
+            businessLogic.RunLogicForWindowSetAdd(out _, ref wg, oWindowsetObject, EUnitType.LeftHanded, null, Guid.Empty, null);
             businessLogic.PerformMullValidation(wg, oWindowsetObject);
 
             //////////////////////////////////////////////////////////

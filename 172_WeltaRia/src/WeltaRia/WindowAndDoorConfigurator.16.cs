@@ -87,7 +87,7 @@ namespace WeltaRia
                         ScreensRequired = bScreensRequired,
                         ParentConfiguratorType = ParentConfiguratorType,
                         CheckPKUpdate = false,
-                        Preferences = oDA.SeldaVexAppConfig.ApplyPrefsToLostAnswersOnUpdate
+                        Preferences = oDA.ParadigmPlusAppConfig.ApplyPrefsToLostAnswersOnUpdate
                             ? m_lPreferences
                             : null,
                         ForCopy = false,
@@ -291,7 +291,7 @@ namespace WeltaRia
                         bool isBetterGood = false;
                         // This applies the matched windowset to the changed group as a new unit
                         // and then validates its mulls before the DEC step.
-                        addFormLogic.RunLogicForWindowSetAdd(ref isBetterGood, ref changedWindowGroup,
+                        addFormLogic.RunLogicForWindowSetAdd(out _, ref changedWindowGroup,
                             matchWindowset, WeltaRia.BusinessLogic.EUnitType.eUT_HRU, null,
                             Guid.Empty, null);
                         addFormLogic.PerformMullValidation(changedWindowGroup, matchWindowset);
@@ -514,7 +514,7 @@ namespace WeltaRia
                 new WeltaRia.DECGraphic.CombinedProductSelectionAndDECConfiguration(
                     null, originalLIM, m_ConfigAppObject, m_oQuote, false, bScreensRequired, oDA,
                     m_dctDataAccess, m_sToken, iconAppIcon,
-                    WeltaRia.BusinessLogic.BusinessLogicDEC.GetDECFormTitle(oDA.SeldaVexAppConfig,
+                    WeltaRia.BusinessLogic.BusinessLogicDEC.GetDECFormTitle(oDA.ParadigmPlusAppConfig,
                         oClientInfo),
                     NumericDisplayParameters.DisplayMeasurementType, NumericDisplayParameters.FractionTolerance,
                     KeepOverRidePricing, KeepOverriddenCustomerPricing, GetConfiguratorVersion(),
@@ -774,7 +774,7 @@ namespace WeltaRia
                 TormeVex.AWindow oWindow = oWS.Windows[0];
 
                 //get flag tthat tells us to ignore the visibility of the questions too
-                bool ignoreVisible = oWG.SeldaVexAppConfig.ApplyGlobalChangesToInvisibleQandA;
+                bool ignoreVisible = oWG.ParadigmPlusAppConfig.ApplyGlobalChangesToInvisibleQandA;
 
                 //limits in the way, cause you only either apply Q's, Grille Q's or DIM Q's, so set the min and the max
                 //then set the correct values.   We choose the smallest diff.
@@ -1049,7 +1049,7 @@ namespace WeltaRia
                 RunUpdateTheWorld(oWG, false, false, false, true);
 
                 //get flag tthat tells us to ignore the visibility of the questions too
-                bool ignoreVisible = oWG.SeldaVexAppConfig.ApplyGlobalChangesToInvisibleQandA;
+                bool ignoreVisible = oWG.ParadigmPlusAppConfig.ApplyGlobalChangesToInvisibleQandA;
 
                 //limits in the way, cause you only either apply Q's, Grille Q's or DIM Q's, so set the min and the max
                 //then set the correct values.   We choose the smallest diff.

@@ -943,7 +943,7 @@ namespace WeltaRia
 			}
 			// oWG may be a new group while the windowset comes from windowgroup. windowgroup is
 			// replaced by oWG only at the end.
-			busLogic.RunLogicForWindowSetAdd(ref error, ref oWG, windowgroup.WindowSets[0], EUnitType.WindowCall,
+			busLogic.RunLogicForWindowSetAdd(out _, ref oWG, windowgroup.WindowSets[0], EUnitType.WindowCall,
 											 new Standard(), Guid.Empty, null);
 			busLogic.PerformMullValidation(oWG, windowgroup.WindowSets[0]);
 			oWG.DrawMe();

@@ -6,6 +6,10 @@ namespace TormeVex.Brands
         NotFound,
         Access,
         SqlLite,
-        SqlServer
+        SqlServer,
+        AccessDB = Access,
+        AccessPPlusDB = Access,
+        SQLite = SqlLite,
+        SqliteDB = SqlLite,
     }
 }

@@ -6,6 +6,7 @@ namespace TormeVex.Brands
         Unknown = 0,
         Active = 1,
         // The brands that opted in to this version's data (LineItemOptions' connection lookup).
-        OptedIn = 2
+        OptedIn = 2,
+        AllBrands = Unknown,
     }
 }

@@ -10,6 +10,16 @@ namespace TormeVex.PerformanceData
         OnQuestionAnswered,
         OnConfiguratorCancelled,
         OnEditCompleted,
+        Build_More,
+        DevelopmentStyle,
+        LineItemReturnedToProcess,
+        PricingMullGroup,
+        PricingTime,
+        Pricing_BuildAndCalculateBasePrice,
+        ProcessWarmStartTimer,
+        TotalConfigurationTime,
+        ConvertLIMToWG,
+        DEC,
     }
 
     /// <summary>The operations whose totals are counted.</summary>
@@ -19,6 +29,7 @@ namespace TormeVex.PerformanceData
         DidNotApplyCustomerLineDefaults,
         Configure,
         ChargeLine,
+        WarmStartPerformed,
     }
 
     /// <summary>Where the program's performance records go; no recording is done while it is unset.</summary>
