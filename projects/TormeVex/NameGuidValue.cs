@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex
 {
-    public class NameGuidValue
+    public partial class NameGuidValue
     {
         public Guid ID { get; set; }
         public string Name { get; set; }

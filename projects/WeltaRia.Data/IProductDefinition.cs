@@ -1,7 +1,7 @@
 namespace WeltaRia.Data
 {
     /// <summary>A window set or window as an A/B test evaluator sees it.</summary>
-    public interface IProductDefinition
+    public partial interface IProductDefinition
     {
     }
 }

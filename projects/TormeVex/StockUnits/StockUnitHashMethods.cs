@@ -6,5 +6,11 @@ namespace TormeVex.StockUnits
         Full,
         ExactUnitConfiguration,
 
+        Instance,
+        Composite,
+        PKSets,
+        NonColorMonotonicFingerprint,
+        SimpleMonotonicFingerprint,
+        ProductKnowledgeSets = PKSets,
     }
 }

@@ -77,6 +77,15 @@ namespace ApplicationQuery.Broker
     /// <summary>A value a query broker answers.</summary>
     public class QueryFieldValue
     {
+        /// <summary>The answer when the broker holds no value for the query.</summary>
+        public static readonly QueryFieldValue NoResult = new QueryFieldValue(null);
+
+        public QueryFieldValue(object value)
+        {
+            Value = value;
+        }
+
+        public object Value { get; private set; }
     }
 
     /// <summary>The tree of results a context query answers.</summary>
