@@ -18,7 +18,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         ' Declared outside the part loop, so a part with no Part Type instruction reuses the value
         ' from the previous part.
         Dim lcPartType As String = ""
-        Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", oWindow)
+        Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", Nothing, oWindow)
 
         ' Pocket prevention stays on unless this is a Windquest Double Hung, or the sash split is
         ' known and is neither Even nor 1/3 - 1/3 on a product other than Single Hung, Single
@@ -33,7 +33,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                 If Not (lcSashSplit = "Even" Or lcSashSplit.Contains("1/3 - 1/3") Or
                         lcProductName = "Single Hung" Or lcProductName = "Single Slider" Or lcProductName = "Picture Sliders") Then
                     'Also, look to the BOM file for the Unit and Prevent Pocket Condition
-                    Dim lcCondition As String = Retrieve_BOM_Condition_Value(oWindow.BOMConditionsDataTable, oWindow.ModelQuestion.Text, oWindow.Dimensions("Quantity").CurrentAnswer.ToString,
+                    Dim lcCondition As String = Retrieve_BOM_Condition_Value(oWindow.BOMConditionsDataTable, oWindow.ModelQuestion.CurrentAnswerBackendName, oWindow.Dimensions("Quantity").CurrentAnswer.ToString,
                                                                                 "nd", "Prevent Pocket")
                     lbPreventPocket = False
                 End If
@@ -116,7 +116,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
     ''' the cut length itself.
     ''' </summary>
     Private Sub AddSawLoadLengthInstruction(ByVal oWindow As AWindow, ByVal oAssembly As MultilevelBom, ByVal oPart As MultilevelBomPart)
-        Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", oWindow)
+        Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", Nothing, oWindow)
         'Add Saw Load Length Instruction
         If oPart.Instructions("Cut Length") IsNot Nothing _
             AndAlso IsNumeric(oPart.Instructions("Cut Length").Value) Then
@@ -179,7 +179,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
     ''' </summary>
     Private Sub AddCartNameInstruction(ByVal oWindow As AWindow, ByVal oAssembly As MultilevelBom)
         If oAssembly.Name.Contains("Sash") Then
-            Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", oWindow)
+            Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", Nothing, oWindow)
             Dim loCartNameInst As New MultilevelBomInstruction("Cart Name", "")
 
             Select Case lcProductName
@@ -264,7 +264,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
     Private Sub AddCartNameInstruction_Teutonic_Forgent(ByVal oWindow As AWindow, ByVal oAssembly As MultilevelBom)
         Dim lcCartName As String = oAssembly.Name
         Dim lbIsDirectSet As Boolean = CC_IsForgentDirectSet(oWindow)
-        Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", oWindow)
+        Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", Nothing, oWindow)
         Dim lcWoodType As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model")
         Dim lcProfile As String = ""
         Dim lbIsRadiusHead As Boolean = CC_IsRadiusHead(oWindow)
@@ -278,10 +278,10 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         Dim lnHeight As Single
         Dim lnWidth As Single
 
-        lcSashInteriorColor = CC_GetForgentDWSpeciesFinishColorDescription_CustomPart_New(oWindow, "Sash", "Interior")
-        lcSashInteriorColor = CC_GetForgentDWSpeciesFinishColorDescription_CustomPart_New(oWindow, "Sash", "Interior")
-        lcInnerFrameColor = CC_GetForgentDWSpeciesFinishColorDescription_CustomPart_New(oWindow, "Frame", "Interior")
-        lcSashColorExterior = CC_GetForgentDWSpeciesFinishColorDescription_CustomPart_New(oWindow, "Sash", "Exterior")
+        lcSashInteriorColor = GetSpeciesFinishColorDescription(oWindow, "Sash", "Interior").Finish
+        lcSashInteriorColor = GetSpeciesFinishColorDescription(oWindow, "Sash", "Interior").Finish
+        lcInnerFrameColor = GetSpeciesFinishColorDescription(oWindow, "Frame", "Interior").Finish
+        lcSashColorExterior = GetSpeciesFinishColorDescription(oWindow, "Sash", "Exterior").Finish
 
         ' Film is detected only when the sash interior color description is exactly "Film".
         If lcSashInteriorColor = "Film" Then

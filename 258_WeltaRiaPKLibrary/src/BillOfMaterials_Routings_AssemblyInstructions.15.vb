@@ -46,7 +46,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         If oAssembly.Name.Contains("Mull") Then strAssemblyName = "Mull"
         If oAssembly.Name.Contains("Accessories") Then strAssemblyName = "Accessory"
 
-        oMultilevelBOM = oWindow.MultiLevelBOM.Unit
+        oMultilevelBOM = oWindow.MultiLevelBOM("Unit")
 
         If Not oMultilevelBOM.Instructions("Product Sequence") Is Nothing Then
             If oWindow.SeriesName = "Forgent Series" Then

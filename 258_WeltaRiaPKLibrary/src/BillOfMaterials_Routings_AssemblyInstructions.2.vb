@@ -395,7 +395,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                             ' The angle of deflection is written only for bay and bow
                             ' configurations, as the plain number returned for the parent
                             ' windowset.
-                            AddNewAssemblyInstruction(MNew, "Angle Of Deflection", CStr(BB_GetAngleofDeflection(Common.Windows(v).ParentWindowset)))
+                            AddNewAssemblyInstruction(MNew, "Angle Of Deflection", CStr(CommonConstants.BB_GetAngleofDeflection(Common.Windows(v).ParentWindowset)))
                         End If
 
                         'Corner Offset

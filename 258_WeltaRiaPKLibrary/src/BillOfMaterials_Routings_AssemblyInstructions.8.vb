@@ -248,7 +248,7 @@ BailOut:
        Private Sub Add314FramePrepInstruction(ByVal oWindow As WeltaRia.AWindow, ByVal oAssembly As TormeVex.MultilevelBom)
            Dim oInstruction As TormeVex.MultilevelBomInstruction
            If Not oWindow.ParentCommon Is Nothing Then
-               If CType(oWindow.ParentCommon.Mulls, ArrayList).Count > 0 Then
+               If oWindow.ParentCommon.Mulls.Count > 0 Then
                    Dim oMull As WeltaRia.Mull
 
                    For Each oMull In oWindow.ParentCommon.Mulls

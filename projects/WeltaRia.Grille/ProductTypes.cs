@@ -536,6 +536,7 @@ namespace WeltaRia
         WoodDoubleHungBay,
         WoodSingleHungBay,
         ufNone,
-        Complementary
+        Complementary,
+        PlantOn
     }
 }
