@@ -2360,7 +2360,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                                     // and the head case last. With cases A, B, C: head = C,
                                     // OrRules = [A, B].
                                     rule.ConditionInformation = cases[cases.Count - 1];
-                                    rule.ConditionInformation.Action = SRActions.NoAction;
+                                    rule.ConditionInformation.Action = SRActions.None;
                                     rule.ConditionInformation.OrRules = new SimpleRuleList();
                                     if (cases.Count > 1)
                                     {
@@ -2700,7 +2700,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                 // Last one in the list is added as is.
                 for (int i = 0; i < conds.Count - 1; ++i)
                 {
-                    conds[i].Action = SRActions.AndWord;
+                    conds[i].Action = SRActions.And;
                     ret.AndedRules.Add(conds[i]);
                 }
             }
@@ -2840,7 +2840,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                         // A filter rule is loaded as a normal condition, then re-marked
                         // ConditionTargetBefore. The action value is not carried in the XML, so it
                         // has to be restored here.
-                        condition.ConditionTargetFilterRule.Action = SRActions.ConditionTargetBefore;
+                        condition.ConditionTargetFilterRule.Action = SRActions.ConditionTargetFilter;
                         break;
 
                     case "DetailDrawingName":

@@ -23,6 +23,23 @@ namespace WeltaRiaEditor.RuleBuilder.UI
         QnASetting = 12,
         NFRC = 13,
         AnswerDisplayPropertyOverrides = 14,
-        Steps = 15
+        Steps = 15,
+        // 278, 271, 239: members of another version
+        AccuratePricing = 16,
+        AccessoryPricing = 17,
+        BarPricing = 18,
+        ExtensibleMullPricing = 19,
+        GlassPricing = 20,
+        GrillePricing = 21,
+        LinealPricing = 22,
+        ScreenPricing = 23,
+        SubUnitPricing = 24,
+        UnitPricing = 25,
+        WindowCalc = 26,
+        QuickWindowDetails = 27,
+        QuickWindowProperties = 28,
+        WindowDrawing = 29,
+        PMI_Rules_BOM = 30,
+        EntryDoor_BOM = 31
     }
 }

@@ -31,6 +31,12 @@ namespace WeltaRiaEditor.RuleBuilder.UI
         public bool IsExpanded { get; set; }
         public bool MultiSelected { get; set; }
 
+        /// <summary>Marks the node multi-selected; unforced, a control-click, it toggles.</summary>
+        public void MultiSelect(SelectionTypes selectionType, bool forceSelect)
+        {
+            MultiSelected = forceSelect || !MultiSelected;
+        }
+
         /// <summary>
         /// Where a stored description without a split point turns from the action to its
         /// conditions: the start of its first " for " (the conditions' text begins "for ... units
