@@ -83,10 +83,7 @@ namespace WeltaRia.ClientApplication
                 oUser.SecurityXML = new XMLMerger(oGroups[0].SecurityXML, oUser.SecurityXML).MergeXML();
 
             clsApplicationObject oAppObject = new clsApplicationObject { AppConfig = AppConfig, User = oUser, RemoteDataAccess = oRemoteDataAccess, NetworkIsAvailable = true };
-            string sDatabase = AppConfig.LocalBrabeRenDatabase;
-            BrandDatabaseType eDatabaseType = ZALDETIA.LocalDataAccess.DBFactory.GetDataProviderType(sDatabase) == DataProviderType.SQLite ? BrandDatabaseType.SqlLite : BrandDatabaseType.Access;
-            oAppObject.LocalDataAccess = new ZALDETIA.LocalDataAccess.clsDataAccess(eDatabaseType, sDatabase, oAppObject.AppPath, oUser.UserID, AppConfig, new ZALDETIA.LocalDataAccess.CacheOptions());
-            oAppObject.DataAccess = oAppObject.LocalDataAccess;
+            oAppObject.CreateLocalDataAccess(oUser.UserID);
             oAppObject.VendorProcessList = new ZALDETIA.DealerVendor.DealerVendorProcessList();
             if (!string.IsNullOrEmpty(AppConfig.SQLServerConnectionString))
                 oAppObject.CreateRemoteDataAccessSQL(true);

@@ -18,9 +18,15 @@ namespace ZALDETIA.ApplicationObject
             this.AppPath = AppPath;
             AppConfig = new clsApplicationConfiguration(AppPath);
             User = new clsUser();
+            CreateLocalDataAccess(Guid.Empty);
+        }
+
+        /// <summary>The local database the configuration names (SQLite or Access, by its header) as the local data access and the data access, for the user given.</summary>
+        public void CreateLocalDataAccess(Guid UserID)
+        {
             string sDatabase = AppConfig.LocalBrabeRenDatabase;
             BrandDatabaseType eDatabaseType = ZALDETIA.LocalDataAccess.DBFactory.GetDataProviderType(sDatabase) == DataProviderType.SQLite ? BrandDatabaseType.SqlLite : BrandDatabaseType.Access;
-            LocalDataAccess = new ZALDETIA.LocalDataAccess.clsDataAccess(eDatabaseType, sDatabase, AppPath, Guid.Empty, AppConfig, new ZALDETIA.LocalDataAccess.CacheOptions());
+            LocalDataAccess = new ZALDETIA.LocalDataAccess.clsDataAccess(eDatabaseType, sDatabase, AppPath, UserID, AppConfig, new ZALDETIA.LocalDataAccess.CacheOptions());
             DataAccess = LocalDataAccess;
         }
 

@@ -94,24 +94,10 @@ namespace ZALDETIA.TrackingShared
             }
         }
 
-        /// <summary>Sets the item's writable properties from the row's columns of the same name (DBNull left out).</summary>
+        /// <summary>The item filled from the row's columns of the same name (TormeVex.ModelData.Fill).</summary>
         private static T Fill<T>(T item, DataRow row)
         {
-            foreach (DataColumn column in row.Table.Columns)
-            {
-                System.Reflection.PropertyInfo property = typeof(T).GetProperty(column.ColumnName, System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.IgnoreCase);
-                if (property == null || !property.CanWrite || row.IsNull(column))
-                    continue;
-                Type target = property.PropertyType;
-                object value = row[column];
-                if (target.IsEnum)
-                    value = Enum.ToObject(target, Convert.ToInt64(value));
-                else if (target == typeof(Guid) && !(value is Guid))
-                    value = new Guid(value.ToString());
-                else if (!target.IsInstanceOfType(value))
-                    value = Convert.ChangeType(value, target, System.Globalization.CultureInfo.InvariantCulture);
-                property.SetValue(item, value, null);
-            }
+            TormeVex.ModelData.Fill(item, row);
             return item;
         }
     }
