@@ -361,7 +361,7 @@ namespace WeltaRiaEditor
 				// Initialize below reloads both lists from the database, so unsaved moves must be
 				// saved or dropped before the editor opens.
 				CheckDirty();
-				frmWrappingQuestions frm = new frmWrappingQuestions((Question)lstQuestions.SelectedItem, iWrapID, m_AO);
+				frmWrappingAnswers frm = new frmWrappingAnswers(iWrapID, ((Question)lstQuestions.SelectedItem).QuestionID, m_AO);
 				frm.ShowDialog(this);
 				Initialize();
 			}
@@ -375,7 +375,7 @@ namespace WeltaRiaEditor
 			// list changes.
 			CheckDirty();
 			Question q = new Question();
-			frmWrappingQuestions frm = new frmWrappingQuestions(q, iWrapID, m_AO);
+			frmWrappingAnswers frm = new frmWrappingAnswers(iWrapID, q.QuestionID, m_AO);
 			frm.ShowDialog(this);
 			Initialize();
 	

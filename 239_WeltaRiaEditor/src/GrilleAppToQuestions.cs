@@ -442,7 +442,7 @@ namespace WeltaRiaEditor
 			CheckDirty();
 			if (this.lstQuestions.SelectedItem != null)
 			{
-				GrilleAppQuestion gaq = new GrilleAppQuestion((Question)this.lstQuestions.SelectedItem, this.iGAI, this.m_AO);
+				GrilleAppQToAs gaq = new GrilleAppQToAs((Question)this.lstQuestions.SelectedItem, this.iGAI, this.m_AO);
 				gaq.ShowDialog(this);
 				Initialize(); // refresh list
 			}
@@ -450,7 +450,7 @@ namespace WeltaRiaEditor
 
 		private void butAddQuestion_Click(object sender, System.EventArgs e)
 		{
-			GrilleAppQuestion frmGrilleAppQuestion = new GrilleAppQuestion(new Question() { QuestionID = Guid.Empty }, this.iGAI, this.m_AO);
+			GrilleAppQToAs frmGrilleAppQuestion = new GrilleAppQToAs(new Question() { QuestionID = Guid.Empty }, this.iGAI, this.m_AO);
 			frmGrilleAppQuestion.ShowDialog(this);
 		}
 

@@ -283,7 +283,7 @@ namespace WeltaRiaEditor
 			if (lstDimensions.SelectedItem != null)
 			{
 				Dimension item = (Dimension)lstDimensions.SelectedItem;
-				frmDimension f = new frmDimension(iWindowSetID, item, m_AO);
+				frmDimensionQsToAs f = new frmDimensionQsToAs(item, iWindowSetID, m_AO);
 				f.ShowDialog(this);
 			}//if
 		}
@@ -295,7 +295,7 @@ namespace WeltaRiaEditor
 			// This uses the same editor as for an existing dimension, given a Dimension whose ID
 			// is Guid.Empty. Neither list is reloaded after the dialog closes.
 			item.DimensionID = Guid.Empty;
-			frmDimension f = new frmDimension(iWindowSetID, item, m_AO);
+			frmDimensionQsToAs f = new frmDimensionQsToAs(item, iWindowSetID, m_AO);
 			f.ShowDialog(this);
 		}
 

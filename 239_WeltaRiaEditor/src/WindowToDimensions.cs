@@ -290,7 +290,7 @@ namespace WeltaRiaEditor
 			if (lstDimensions.SelectedItem != null)
 			{
                 Dimension d = (Dimension)lstDimensions.SelectedItem;
-                frmWindowDimension f = new frmWindowDimension(iWindowID, d, m_AO );
+                frmWindowDimensionQsToAs f = new frmWindowDimensionQsToAs(d, iWindowID, m_AO);
 				f.ShowDialog(this);
 				Initialize();
 			}
@@ -301,7 +301,7 @@ namespace WeltaRiaEditor
 			CheckDirty();
             Dimension d = new Dimension();
             d.DimensionID = Guid.Empty;
-			frmWindowDimension f = new frmWindowDimension(iWindowID, d, m_AO);
+			frmWindowDimensionQsToAs f = new frmWindowDimensionQsToAs(d, iWindowID, m_AO);
 			f.ShowDialog(this);
 			// Reload so any dimension created in the dialog is listed.
 			Initialize();

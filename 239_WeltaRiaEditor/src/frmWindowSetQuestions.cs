@@ -371,7 +371,7 @@ namespace WeltaRiaEditor
 			CheckDirty();
 			if(lstQuestions.SelectedItems.Count != 0)
 			{
-				frmLayoutQuestions f2=new frmLayoutQuestions((Question)lstQuestions.SelectedItems[0], iWindowSetID, m_AO);
+				frmLayoutQsToAs f2=new frmLayoutQsToAs((Question)lstQuestions.SelectedItems[0], iWindowSetID, m_AO);
 				f2.ShowDialog(this);
 				Initialize();
 			}
@@ -380,7 +380,7 @@ namespace WeltaRiaEditor
 		private void butAddQuestion_Click(object sender, System.EventArgs e)
 		{
 			CheckDirty();
-			frmLayoutQuestions f2=new frmLayoutQuestions(new Question(), iWindowSetID, m_AO);
+			frmLayoutQsToAs f2=new frmLayoutQsToAs(new Question(), iWindowSetID, m_AO);
 			f2.ShowDialog(this);
 			Initialize();
 		}
