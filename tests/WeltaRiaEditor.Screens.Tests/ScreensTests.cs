@@ -65,5 +65,23 @@ namespace WeltaRiaEditor.Screens.Tests
             var makers = new FormNFRCChooseValues(null, new System.Collections.Generic.List<string> { "XYZ" }, new System.Collections.Generic.List<string> { "ABC-1" }, true, new System.Collections.Generic.List<string> { "ABC", "XYZ" });
             Assert.Equal(new[] { "XYZ" }, makers.SelectedItems);
         }
+
+        [Fact]
+        public void NFRCTesterRunsOnlyTheRulesOfTheChosenProductLine()
+        {
+            var rules = new System.Collections.Generic.List<ManufacturerProductCodeRule>
+            {
+                new ManufacturerProductCodeRule { SearchType = ManufacturerProductCodeRuleSearchType.StartsWith, SearchValue = "LE", DoReplacement = true, ExtraCodeNumber = 3, SaveType = ManufacturerProductCodeRuleSaveType.Found },
+                new ManufacturerProductCodeRule { ProductLines = new System.Collections.Generic.List<string> { "XYZ-2" }, SearchType = ManufacturerProductCodeRuleSearchType.Global, ExtraCodeNumber = 4, SaveType = ManufacturerProductCodeRuleSaveType.Found },
+            };
+            var tester = new FormNFRCTestExtraCodes(null, new System.Collections.Generic.List<string> { "ABC-1", "XYZ-2" }, rules, null);
+            tester.Show();
+            tester.Controls["cboProductLine"].Text = "ABC-1";
+            tester.Controls["txtCode"].Text = "LE-200";
+            ((Button)tester.Controls["butTest"]).PerformClick();
+            var results = ((ListBox)tester.Controls["lstResults"]).Items;
+            Assert.Equal(new object[] { "Remainder: -200", "Extra code 3: LE" }, System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Cast<object>(results)));
+            tester.Close();
+        }
     }
 }
