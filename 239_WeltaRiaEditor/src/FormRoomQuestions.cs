@@ -74,7 +74,7 @@ namespace WeltaRiaEditor
             this.cboQType.Items.Clear();
             // Enum.GetValues returns members sorted by value. The combo index is saved and loaded
             // directly as QuestionType, so the enum order must match the stored codes.
-            foreach (zaldetia.isa.prodcataloglib.QuestionTypes qt in Enum.GetValues(typeof(zaldetia.isa.prodcataloglib.QuestionTypes)))
+            foreach (QuestionTypes qt in Enum.GetValues(typeof(QuestionTypes)))
                 this.cboQType.Items.Add(qt);
             this.cboQType.SelectedIndex = 0;
             this.cboQType.EndUpdate();
@@ -249,7 +249,7 @@ namespace WeltaRiaEditor
                 RoomQuestion roomQuestion = (RoomQuestion)lstQuestions.SelectedItem;
                 if (MessageBox.Show(this, string.Format(Strings.AreYouSureYouWantToDelete, roomQuestion.DisplayName), this.Text, MessageBoxButtons.YesNo) == DialogResult.Yes)
                 {
-                    m_AO.DataAccess.DeleteQuestionRecord(zaldetia.isa.ParadigmPlusLib.QuestionLevel.RoomQuestions, Guid.Empty, roomQuestion.QuestionID);
+                    m_AO.DataAccess.DeleteQuestionRecord(QuestionLevel.RoomQuestions, Guid.Empty, roomQuestion.QuestionID);
                     bQuestionDeleted = true;
                 }
             }

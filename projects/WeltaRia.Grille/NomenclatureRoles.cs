@@ -7,5 +7,6 @@ namespace WeltaRia.Data
         BuildFromAssessment,
         Parent,
         None,
+        eGuidedProductSelection,
     }
 }
