@@ -83,5 +83,27 @@ namespace WeltaRiaEditor.Screens.Tests
             Assert.Equal(new object[] { "Remainder: -200", "Extra code 3: LE" }, System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Cast<object>(results)));
             tester.Close();
         }
+
+        [Fact]
+        public void TableExportListsNoTablesWhenItsDatabaseCannotBeReached()
+        {
+            // The database is this machine's, on a port no server listens on.
+            Exception error = null;
+            System.Threading.ThreadExceptionEventHandler handler = (s, e) => error = e.Exception;
+            Application.ThreadException += handler;
+            try
+            {
+                using (var export = new frmExport("Server=127.0.0.1,1;Database=PKPlus;User ID=editor;Password=editor;Connect Timeout=2"))
+                {
+                    export.Show();
+                    Assert.IsAssignableFrom<System.Data.Common.DbException>(error);
+                    Assert.Empty(((ListBox)export.Controls["listTables"]).Items);
+                }
+            }
+            finally
+            {
+                Application.ThreadException -= handler;
+            }
+        }
     }
 }
