@@ -6,7 +6,7 @@ using System.Drawing;
 
 namespace WeltaRiaEditor
 {
-    public class StatusMessage : ZALDETIA.IConfigurator.IStatusMessage
+    public class StatusMessage : IStatusMessage
     {
         public delegate void ClearDelegate();
         public delegate void UpdateDelegate(string Message, bool NewLine, Color BackColor, bool Append);

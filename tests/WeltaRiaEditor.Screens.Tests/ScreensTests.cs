@@ -105,5 +105,24 @@ namespace WeltaRiaEditor.Screens.Tests
                 Application.ThreadException -= handler;
             }
         }
+
+        [Fact]
+        public void StatusMessageIndentsAppendsAndReplacesLines()
+        {
+            var list = new ListView();
+            list.Columns.Add("Status");
+            var status = new StatusMessage(list);
+            status.Update("Importing");
+            status.IncreaseIndent();
+            status.Update("item 1");
+            status.Update(" done", false, System.Drawing.Color.White, true);
+            status.Update("item 2");
+            status.Update("item 2 failed", false, System.Drawing.Color.OrangeRed);
+            Assert.Equal(new[] { "Importing", "     item 1 done", "     item 2 failed" }, System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(System.Linq.Enumerable.Cast<ListViewItem>(list.Items), i => i.Text)));
+            Assert.Equal(System.Drawing.Color.OrangeRed, list.Items[2].BackColor);
+            status.Clear();
+            status.Update("next");
+            Assert.Equal("next", list.Items[0].Text);
+        }
     }
 }
