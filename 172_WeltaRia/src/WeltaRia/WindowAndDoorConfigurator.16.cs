@@ -38,6 +38,7 @@ using WeltaRia.DECGraphic;
 using WeltaRia.TouchQuote;
 using WeltaRia.PKTest.PKUpdate;
 using WeltaRia.PKTest.PKValidation;
+using WeltaRia.BusinessLogic;
 using StockUnit.Common.Data;
 using System;
 using System.Collections;
@@ -272,7 +273,7 @@ namespace WeltaRia
 
                     WeltaRia.BusinessLogic.BusinessLogicLayoutQuestions logic = new
                         WeltaRia.BusinessLogic.BusinessLogicLayoutQuestions(ConfigAppObject, false);
-                    TormeVex.Globalization.Question unansweredQuestion;
+                    Question unansweredQuestion;
                     Dictionary<Guid, HashSet<Guid>> questionsToKeep = null;
                     // Answers the search result requires are applied first. questionsToKeep then
                     // limits which layout questions count as still needing input.
@@ -339,7 +340,7 @@ namespace WeltaRia
                             SwitchCurrentBrand(changedWindowGroup.DataAccess);
                             newLIM = ConvertWGToLIMForExistingLine(LIM, changedWindowGroup, false, true, false,
                                 true, parameters.DoUpdateLinesLogic, parameters.DoUpdateLinesLogic, true,
-                                TormeVex.InitialConfigurationMethods.ChangedProduct, false);
+                                TormeVex.InitialConfigurationMethods.ChangedProduct, false, null, false);
                             // A special order approval requirement on the changed group is carried
                             // up to the configurator. An approval value of None leaves the
                             // existing setting alone.
@@ -403,7 +404,7 @@ namespace WeltaRia
                 bool wantToUseTheBlankAnswer = (answerDisplayName.Trim().Length == 0);
                 bool imGood = false;
                 foreach (QuestionGroup qg in nomenclatureWindow.QuestionGroups) {
-                    foreach (TormeVex.Globalization.Question question in qg.Questions) {
+                    foreach (Question question in qg.Questions) {
                         //Find the question we want to override.
                         //NOTE: next break is here to get us to the next override answer when we're sucessfully done with 
                         //this override.
@@ -421,8 +422,8 @@ namespace WeltaRia
                             continue;
                         }
 
-                        TormeVex.Globalization.Answer ansToSelect = null;
-                        foreach (TormeVex.Globalization.Answer answer in question.Answers) {
+                        Answer ansToSelect = null;
+                        foreach (Answer answer in question.Answers) {
                             // Hidden answers are never selected. An exact display name match wins
                             // over the blank answer only when it appears earlier in the list.
                             if (!answer.Visible) { continue; }
@@ -672,7 +673,7 @@ namespace WeltaRia
                 return false;
             }
 
-            TormeVex.AWindowGroup oWG = windowgroup;
+            AWindowGroup oWG = windowgroup;
 
             //there's only one windowset on this WG and one window in this windowset
             if (oWG.WindowSets.Count != 1 || oWG.WindowSets[0].Windows.Count != 1) {
@@ -680,8 +681,8 @@ namespace WeltaRia
             }
 
             //set this booger and get its named window
-            TormeVex.AWindowset oWS = oWG.WindowSets[0];
-            TormeVex.AWindow oWindow = oWS.Windows[0];
+            AWindowset oWS = oWG.WindowSets[0];
+            AWindow oWindow = oWS.Windows[0];
 
 
             //call this thing in until we're maxed out
@@ -762,7 +763,7 @@ namespace WeltaRia
                     return false;
                 }
 
-                TormeVex.AWindowGroup oWG = windowgroup;
+                AWindowGroup oWG = windowgroup;
 
                 //there's only one windowset on this WG and one window in this windowset
                 if (oWG.WindowSets.Count != 1 || oWG.WindowSets[0].Windows.Count != 1) {
@@ -770,8 +771,8 @@ namespace WeltaRia
                 }
 
                 //set this booger and get its named window
-                TormeVex.AWindowset oWS = oWG.WindowSets[0];
-                TormeVex.AWindow oWindow = oWS.Windows[0];
+                AWindowset oWS = oWG.WindowSets[0];
+                AWindow oWindow = oWS.Windows[0];
 
                 //get flag tthat tells us to ignore the visibility of the questions too
                 bool ignoreVisible = oWG.ParadigmPlusAppConfig.ApplyGlobalChangesToInvisibleQandA;
@@ -796,7 +797,7 @@ namespace WeltaRia
                     ? dimGroupMinOrderDiff
                     : grilleGroupOrderDiff;
 
-                TormeVex.AWindowGroup wgToApplyChangesTo = null;
+                AWindowGroup wgToApplyChangesTo = null;
 
                 // When the dimension group is unordered, the minimum is int.MinValue and this
                 // pre-size pass is skipped entirely.
@@ -1032,7 +1033,7 @@ namespace WeltaRia
                     return false;
                 }
 
-                TormeVex.AWindowGroup oWG = windowgroup;
+                AWindowGroup oWG = windowgroup;
 
                 //there's only one windowset on this WG and one window in this windowset
                 if (oWG.WindowSets.Count != 1 || oWG.WindowSets[0].Windows.Count != 1) {
@@ -1040,8 +1041,8 @@ namespace WeltaRia
                 }
 
                 //set this booger and get its named window
-                TormeVex.AWindowset oWS = oWG.WindowSets[0];
-                TormeVex.AWindow oWindow = oWS.Windows[0];
+                AWindowset oWS = oWG.WindowSets[0];
+                AWindow oWindow = oWS.Windows[0];
 
                 //set grow size here so all the code for the rest of the WG happens with grow size set.
                 oWS.GrowSize = true;
@@ -1063,7 +1064,7 @@ namespace WeltaRia
                     ? dimGroupMinOrderDiff
                     : grilleGroupOrderDiff;
 
-                TormeVex.AWindowGroup wgToApplyChangesTo = null;
+                AWindowGroup wgToApplyChangesTo = null;
 
                 if (mininalGroupOrder != int.MinValue)
                     WeltaRia.BusinessLogic.BusinessLogicGlobalChanges.ApplyGlobalChangesToWindowQuestions(oWG,

@@ -434,7 +434,7 @@ namespace WeltaRia
 		public bool NewEDILineItemMaster(ref string olom, string EdiData, ref string ErrorMessage)
 		{
 			clsLineItemMaster oLineItemMaster = new clsLineItemMaster();
-			TormeVex.Quotation.EDIConfiguratorData oData = new TormeVex.Quotation.EDIConfiguratorData();
+			EDIConfiguratorData oData = new EDIConfiguratorData();
 			oData.LoadSerialization(EdiData);
 			oLineItemMaster.LoadSerialization(olom);
 			bool b = NewEDILineItemMaster(ref oLineItemMaster, oData, ref ErrorMessage);
@@ -732,7 +732,7 @@ namespace WeltaRia
 		/// <returns></returns>
 		public bool NewLineItemMasterFromNameValuePairs(ConfiguratorLineItemMasterFromNameValuesParams oParams)
 		{
-			var possibleTargets = new Dictionary<int, WeltaRia.BusinessLogic.FENMEROImport>();
+			var possibleTargets = new Dictionary<int, FENMEROImport>();
 			var objBusinessLogicLineImport = new WeltaRia.BusinessLogic.BusinessLogicLineImport();
 
 			var oLog = new FENMEROUnitImportLog(oParams.LineData.EnableLogging);

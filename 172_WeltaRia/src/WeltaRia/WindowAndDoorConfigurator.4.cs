@@ -40,6 +40,7 @@ using TormeVex.ABTesting;
 using WeltaRia.StructuredMulls.MullProductLogic;
 using WeltaRia.SaleNote;
 using WeltaRia.DecGraphic;
+using WeltaRia.BusinessLogic;
 
 #endregion
 
@@ -913,7 +914,7 @@ namespace WeltaRia
             {
                 for (int iWS = 0; iWS < this.windowgroup.WindowSets.Count; iWS++)
                 {
-                    WeltaRia.CommonPLLogic.AWindowset oAWS;
+                    AWindowset oAWS;
                     oAWS = this.windowgroup.WindowSets[iWS];
 
                     for (int iWin = 0; iWin < oAWS.Windows.Count; iWin++)
@@ -940,7 +941,7 @@ namespace WeltaRia
 
                 for (int iWS = 0; iWS < this.windowgroup.WindowSets.Count; iWS++)
                 {
-                    WeltaRia.CommonPLLogic.AWindowset oAWS;
+                    AWindowset oAWS;
                     oAWS = this.windowgroup.WindowSets[iWS];
 
                     for (int iWin = 0; iWin < oAWS.Windows.Count; iWin++)

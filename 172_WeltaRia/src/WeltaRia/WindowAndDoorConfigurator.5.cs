@@ -322,12 +322,12 @@ namespace WeltaRia
                     if (shouldProceed)
                     {
                         int assemblyCount = brandCache.GetAssemblyCacheCount(dllType);
-                        TTrace.Debug.Send("PKCachedAssemblies: " + dllType.ToString(), logText + assemblyCount.ToString());
+                        TraceTool.TTrace.Debug.Send("PKCachedAssemblies: " + dllType.ToString(), logText + assemblyCount.ToString());
                     }
                     if (shouldPrintAssemblies)
                     {
                         int classCount = brandCache.GetAssemblyCacheCount(dllType);
-                        TTrace.Debug.Send("PKCachedClasses: " + dllType.ToString(), logText + classCount.ToString());
+                        TraceTool.TTrace.Debug.Send("PKCachedClasses: " + dllType.ToString(), logText + classCount.ToString());
                     }
                 }
             }

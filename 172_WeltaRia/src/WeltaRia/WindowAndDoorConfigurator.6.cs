@@ -830,7 +830,7 @@ namespace WeltaRia
                         for (int lineIndex = 0; lineIndex < oLIM.LineItems.Count; lineIndex++)
                         {
                             TormeVex.Quotation.clsLineItem oLine = (TormeVex.Quotation.clsLineItem)oLIM.LineItems[lineIndex];
-                            TormeVex.ZALDETIAAssociates.AVSACommon clickBlocker = null;
+                            AVSACommon clickBlocker = null;
                             // A line is first matched to a mull window group by ID. Additional
                             // lines are searched only when no mull group has that ID.
                             foreach (AMullWindowGroup oMWG in this.windowgroup.mullWindowGroups)

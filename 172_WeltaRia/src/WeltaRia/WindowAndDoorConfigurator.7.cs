@@ -680,7 +680,7 @@ namespace WeltaRia
                 bReturn = false;
                 ZALDETIABox.Show(oMissingSeriesException.Message, Strings.EditLine, System.Windows.Forms.MessageBoxButtons.OK, SystemIcons.Error);
             }
-            catch (TormeVex.FilteredWindowsetException oFilteredWindowsetException)
+            catch (WeltaRia.Data.FilteredWindowsetException oFilteredWindowsetException)
             {
                 bReturn = false;
                 ZALDETIABox.Show(oFilteredWindowsetException.Message, Strings.EditLine, System.Windows.Forms.MessageBoxButtons.OK, SystemIcons.Error);

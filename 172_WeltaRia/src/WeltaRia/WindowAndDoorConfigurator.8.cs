@@ -96,7 +96,7 @@ namespace WeltaRia
                 }
                 else
                 {
-                    OutputLine = ConvertWGToLIMForExistingLine(oOriginalLine, oWG);
+                    OutputLine = ConvertWGToLIMForExistingLine(oOriginalLine, oWG, false, true, false, true, false, false, true, InitialConfigurationMethods.Direct, false, null, false);
                 }
 
                 bRet = true;
@@ -126,7 +126,7 @@ namespace WeltaRia
                 GetConvertor();
                 var wg = ConvertExistingLIMToWG(lom);
 
-                foreach (CommonLibrary.NameValue.NameGuidValue nameValue in PKData)
+                foreach (CommonLibrary.NameGuidValue nameValue in PKData)
                     foreach (AWindowset set in wg.WindowSets)
                     foreach (AWindow win in set.Windows)
                         if (nameValue.ID == Guid.Empty || win.ID == nameValue.ID)
