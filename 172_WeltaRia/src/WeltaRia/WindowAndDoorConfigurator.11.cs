@@ -239,11 +239,11 @@ namespace WeltaRia
 			} else {
 
 				//Open product selection form.
-				ProductSelectionForm pfrm = null;
+				UI.ProductSelectionForm pfrm = null;
 				// Custom mulled units are offered in debug mode or when the user has the
 				// CreateCustomMulledUnit right.
 				bool CustomProcess = bDebug || ValidateSecurity("CreateCustomMulledUnit");
-				pfrm = new ProductSelectionForm(this.m_dctDataAccess, wg, m_sToken, false,CustomProcess,  NumericDisplayParameters,this.m_ConfigAppObject, this.iconAppIcon, this.ParentWindowHandle);
+				pfrm = new UI.ProductSelectionForm(this.m_dctDataAccess, wg, m_sToken, false,CustomProcess,  NumericDisplayParameters,this.m_ConfigAppObject, this.iconAppIcon, this.ParentWindowHandle);
                 pfrm.PartsButtonVisible = wg.ParadigmPlusAppConfig.ShowPartsButton;
                 pfrm.ConfigurationSessionPerformanceInfo = ConfigurationSessionPerformanceData;
 				// Reopens the tree at the node used by the previous new line. m_iPrevTreeID is -1

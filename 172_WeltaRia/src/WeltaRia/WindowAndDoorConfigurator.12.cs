@@ -840,7 +840,7 @@ namespace WeltaRia
         {
             // Stays -1 when the dialog is cancelled. The ref arguments are then left unchanged.
             var iReturnValue = -1;
-            var frmAdd = new ProductSelectionForm(
+            var frmAdd = new UI.ProductSelectionForm(
                 GetWindowGroup(),
                 false,
                 false,

@@ -96,7 +96,7 @@ namespace WeltaRia
             }
             catch (Exception ex)
             {
-                using (var e = new Errorhandler.ErrorHandler(ex))
+                using (var e = new ZALDETIA.Errorhandler.ErrorHandler(ex))
                 {
                     e.ShowDialog();
                 }

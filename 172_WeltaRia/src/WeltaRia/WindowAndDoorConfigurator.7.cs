@@ -575,10 +575,10 @@ namespace WeltaRia
                 // this variable to be populated if within the StartConfigurator call the UX configuraotr 
                 // is used and the user selects multiple products/line items to be built on new lines
                 LineItemMasterList oLineItemMasterList;
-                TormeVex.Quotation.TouchQ.TouchQuoteParameters oTouchQuoteParameters = null;
+                TouchQuoteParameters oTouchQuoteParameters = null;
                 if (!(string.IsNullOrEmpty(oParams.TouchQuoteParametersSerialized)))
                 {
-                    oTouchQuoteParameters = new TormeVex.Quotation.TouchQ.TouchQuoteParameters();
+                    oTouchQuoteParameters = new TouchQuoteParameters();
                     oTouchQuoteParameters.LoadSerialization(oParams.TouchQuoteParametersSerialized);
                 }
 

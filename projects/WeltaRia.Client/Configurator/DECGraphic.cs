@@ -6,7 +6,7 @@ namespace WeltaRia.DECGraphic
     }
 
     /// <summary>What 172 hands the combined product selection and DEC dialogs.</summary>
-    public class CombinedProductSelectionAndDECConfiguration
+    public partial class CombinedProductSelectionAndDECConfiguration : WeltaRia.BusinessLogic.ConfigurationSessionParameters
     {
     }
 }

@@ -1,0 +1,68 @@
+using System.Collections.Generic;
+using System.Windows.Forms;
+using TormeVex;
+
+namespace WeltaRia
+{
+    /// <summary>A mulled unit's multilevel BOM: its common assemblies and one list per window.</summary>
+    public class MultilevelBomWrapper
+    {
+        public MultilevelBomList CommonAssemblies { get; set; }
+        public List<MultilevelBomList> WindowAssemblies { get; set; }
+    }
+
+    /// <summary>What the multilevel BOM viewer shows.</summary>
+    public class MultiLevelBomViewerParameters
+    {
+        public List<MultilevelBomWrapper> Wrappers { get; set; }
+
+        /// <summary>True for the manufacturer's own users.</summary>
+        public bool InternalUser { get; set; }
+    }
+
+    /// <summary>
+    /// The configurator's multilevel BOM viewer: a tree of each mulled unit's common and window
+    /// assemblies with their parts (part numbers and quantities).
+    /// </summary>
+    public class MultilevelBomViewer : Form
+    {
+        public MultilevelBomViewer(MultiLevelBomViewerParameters parameters)
+        {
+            Text = "Bill of Materials";
+            Width = 640;
+            Height = 520;
+            var tree = new TreeView { Dock = DockStyle.Fill };
+            var unitNumber = 0;
+            foreach (var wrapper in parameters.Wrappers ?? new List<MultilevelBomWrapper>())
+            {
+                var unit = tree.Nodes.Add("Unit " + ++unitNumber);
+                AddAssemblies(unit.Nodes.Add("Common"), wrapper.CommonAssemblies);
+                var windowNumber = 0;
+                foreach (var window in wrapper.WindowAssemblies ?? new List<MultilevelBomList>())
+                {
+                    AddAssemblies(unit.Nodes.Add("Window " + ++windowNumber), window);
+                }
+            }
+
+            tree.ExpandAll();
+            Controls.Add(tree);
+        }
+
+        private static void AddAssemblies(TreeNode parent, MultilevelBomList assemblies)
+        {
+            if (assemblies == null)
+            {
+                return;
+            }
+
+            foreach (MultilevelBom assembly in assemblies)
+            {
+                var node = parent.Nodes.Add((assembly.PartNumber ?? assembly.Name) + "  " + assembly.Description + "  x" + assembly.Value);
+                foreach (MultilevelBomPart part in assembly.Parts ?? new MultilevelBomPartList())
+                {
+                    node.Nodes.Add(part.ID + "  x" + part.Value);
+                }
+            }
+        }
+    }
+}

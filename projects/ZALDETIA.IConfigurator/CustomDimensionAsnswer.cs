@@ -1,0 +1,9 @@
+namespace WeltaRia
+{
+    /// <summary>An answer of a custom dimension the PK test harness offers (GetPKTestingCustomDimensions; 172 spells it so).</summary>
+    public class CustomDimensionAsnswer
+    {
+        public string BackendName { get; set; }
+        public string DisplayName { get; set; }
+    }
+}
