@@ -755,7 +755,7 @@ namespace WeltaRia
                 }
                 else
                 {
-                    CreateNewLIM(ref lom); //pure AC      
+                    CreateNewLIM(ref lom, AllowMultiSelect); //pure AC      
                 }
             }
 

@@ -214,7 +214,7 @@ namespace WeltaRia
                 updatePKParams.ChangesXML = changesXML;
 
                 // determine the transformation matching rule if applicable
-                if (oDA.CurrentSchemaVersion >= CurrentSchemaVersion.Version57 && !transformVcr)
+                if (oDA.CurrentSchemaVersion >= DBSchemaVersions.Version57 && !transformVcr)
                 {
                     // Remote mode reads release data through the BrabeRen connection string in
                     // the app config, and local mode through the local BrabeRen database.
@@ -749,7 +749,7 @@ namespace WeltaRia
         public bool NewWindowGroupFromWSIDAndLayout(int WSID)
         {
             var businessLogic = new AddFormBusinessLogic(m_dctDataAccess, m_ConfigAppObject, false);
-            var wg = GetNewWindowGroup();
+            var wg = GetNewWindowGroup(null);
 
             var retrieveOptions = new WindowSetImages()
             {

@@ -661,7 +661,7 @@ namespace WeltaRia
 
                         #endregion
                         //sync up the LIM from the new WG
-                        LineItemMaster LIMNew = ConvertWGToLIMForExistingLine(LIM, wgNew, false, true, false, true, DoUpdateLinesLogic, DoUpdateLinesLogic, true, InitialConfigurationMethods.Use1to1Ratio, false, null, false);
+                        clsLineItemMaster LIMNew = ConvertWGToLIMForExistingLine(LIM, wgNew, false, true, false, true, DoUpdateLinesLogic, DoUpdateLinesLogic, true, InitialConfigurationMethods.Use1to1Ratio, false, null, false);
                         // Stop always wins. StopUnlessForced is applied only when the converted
                         // line came back NotStopped, so it never replaces a stop type the
                         // conversion already set. For example, Stop with NotStopped gives Stop,

@@ -311,7 +311,7 @@ namespace WeltaRia
 			// drawing. Each mulled group below is drawn again on its own for its line drawing.
 			oWG.DrawMe();
 
-			PrimeConverter platformConverter = new PrimeConverter();
+			ZALDETIA.Controls.RenderControl.PrimeConverter platformConverter = new ZALDETIA.Controls.RenderControl.PrimeConverter();
 			oTempLineItemMaster.SerializedDrawingPrimes = platformConverter.ConvertPrimeToStream(oWG.GetPrimeContainers());
 			oTempLineItemMaster.Description = "";
 			oTempLineItemMaster.LeadTime = 0;
@@ -613,7 +613,7 @@ namespace WeltaRia
             if (success)
             {
                 
-                success &= GenerateLineItemMaster(Windowgroup, out var clm);
+                success &= GenerateLineItemMaster(Windowgroup, out var clm, null);
                 parameters.LineItemMaster = clm;
             }
             return success;

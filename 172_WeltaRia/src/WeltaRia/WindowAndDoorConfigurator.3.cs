@@ -166,7 +166,7 @@ namespace WeltaRia
                 sgEditor.ReleaseDataAccess += this.OnDataAccessReleased;
 
                 // The cast throws if the window carries a stained-glass object of another type.
-                sgEditor.StainedGlassObj = (StainedGlass)wg.WindowSets[0].Windows[0].StainedGlassObj;
+                sgEditor.StainedGlassObj = (CommonPLLogic.StainedGlass)wg.WindowSets[0].Windows[0].StainedGlassObj;
                 // The status is seeded from the first line item. A missing master or one with no
                 // line items starts as NotConfigured.
                 if (originalLIM == null || originalLIM.LineItems.Count == 0)

@@ -919,7 +919,7 @@ namespace WeltaRia
 
                     for (int iWin = 0; iWin < oAWS.Windows.Count; iWin++)
                     {
-                        WeltaRia.CommonSupport.AWindow oAWin;
+                        AWindow oAWin;
                         oAWin = oAWS.Windows[iWin];
 
                         if (oAWin.ID == WindowID)
@@ -946,7 +946,7 @@ namespace WeltaRia
 
                     for (int iWin = 0; iWin < oAWS.Windows.Count; iWin++)
                     {
-                        WeltaRia.CommonSupport.AWindow oAWin;
+                        AWindow oAWin;
                         oAWin = oAWS.Windows[iWin];
 
                         if (oAWin.ID == WindowID)

@@ -102,7 +102,7 @@ namespace WeltaRia.BusinessLogic
             }
         }
 
-        private static void SyncDimension(AVSAObject owner, Dimension source, Dimension target)
+        internal static void SyncDimension(AVSAObject owner, Dimension source, Dimension target)
         {
             if (target == null)
             {
