@@ -94,7 +94,7 @@ namespace ApplicationQuery.Broker
     }
 
     /// <summary>A broker that answers single-value and context queries (the configurator's data broker derives from it).</summary>
-    public abstract class AQueryBroker
+    public abstract partial class AQueryBroker
     {
         public abstract QueryFieldValue RequestData(SingleValueQuery request, ContextQueryResultTree contextTree);
         public abstract ContextQueryResultTree RequestData(ContextQuery request, ContextQueryResultTree contextTree);
