@@ -311,7 +311,7 @@ namespace WeltaRia
 			// drawing. Each mulled group below is drawn again on its own for its line drawing.
 			oWG.DrawMe();
 
-			PrimeConverter platformConverter = new PrimeConverter();
+			ZALDETIA.Controls.RenderControl.PrimeConverter platformConverter = new ZALDETIA.Controls.RenderControl.PrimeConverter();
 			oTempLineItemMaster.SerializedDrawingPrimes = platformConverter.ConvertPrimeToStream(oWG.GetPrimeContainers());
 			oTempLineItemMaster.Description = "";
 			oTempLineItemMaster.LeadTime = 0;
@@ -434,7 +434,7 @@ namespace WeltaRia
 		public bool NewEDILineItemMaster(ref string olom, string EdiData, ref string ErrorMessage)
 		{
 			clsLineItemMaster oLineItemMaster = new clsLineItemMaster();
-			TormeVex.Quotation.EDIConfiguratorData oData = new TormeVex.Quotation.EDIConfiguratorData();
+			EDIConfiguratorData oData = new EDIConfiguratorData();
 			oData.LoadSerialization(EdiData);
 			oLineItemMaster.LoadSerialization(olom);
 			bool b = NewEDILineItemMaster(ref oLineItemMaster, oData, ref ErrorMessage);
@@ -613,7 +613,7 @@ namespace WeltaRia
             if (success)
             {
                 
-                success &= GenerateLineItemMaster(Windowgroup, out var clm);
+                success &= GenerateLineItemMaster(Windowgroup, out var clm, null);
                 parameters.LineItemMaster = clm;
             }
             return success;
@@ -732,7 +732,7 @@ namespace WeltaRia
 		/// <returns></returns>
 		public bool NewLineItemMasterFromNameValuePairs(ConfiguratorLineItemMasterFromNameValuesParams oParams)
 		{
-			var possibleTargets = new Dictionary<int, WeltaRia.BusinessLogic.FENMEROImport>();
+			var possibleTargets = new Dictionary<int, FENMEROImport>();
 			var objBusinessLogicLineImport = new WeltaRia.BusinessLogic.BusinessLogicLineImport();
 
 			var oLog = new FENMEROUnitImportLog(oParams.LineData.EnableLogging);

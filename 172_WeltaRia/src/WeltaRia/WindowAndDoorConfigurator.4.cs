@@ -40,6 +40,7 @@ using TormeVex.ABTesting;
 using WeltaRia.StructuredMulls.MullProductLogic;
 using WeltaRia.SaleNote;
 using WeltaRia.DecGraphic;
+using WeltaRia.BusinessLogic;
 
 #endregion
 
@@ -913,12 +914,12 @@ namespace WeltaRia
             {
                 for (int iWS = 0; iWS < this.windowgroup.WindowSets.Count; iWS++)
                 {
-                    WeltaRia.CommonPLLogic.AWindowset oAWS;
+                    AWindowset oAWS;
                     oAWS = this.windowgroup.WindowSets[iWS];
 
                     for (int iWin = 0; iWin < oAWS.Windows.Count; iWin++)
                     {
-                        WeltaRia.CommonSupport.AWindow oAWin;
+                        AWindow oAWin;
                         oAWin = oAWS.Windows[iWin];
 
                         if (oAWin.ID == WindowID)
@@ -940,12 +941,12 @@ namespace WeltaRia
 
                 for (int iWS = 0; iWS < this.windowgroup.WindowSets.Count; iWS++)
                 {
-                    WeltaRia.CommonPLLogic.AWindowset oAWS;
+                    AWindowset oAWS;
                     oAWS = this.windowgroup.WindowSets[iWS];
 
                     for (int iWin = 0; iWin < oAWS.Windows.Count; iWin++)
                     {
-                        WeltaRia.CommonSupport.AWindow oAWin;
+                        AWindow oAWin;
                         oAWin = oAWS.Windows[iWin];
 
                         if (oAWin.ID == WindowID)
