@@ -85,10 +85,8 @@ namespace ZALDETIA.SchedulerNET
 			hpHelpProvider.SetHelpNavigator((Control) this, System.Windows.Forms.HelpNavigator.Topic);
 			hpHelpProvider.SetShowHelp((Control) this, true);
 
-			// This is the folder holding the assembly: everything before the last backslash of its
-			// location. Report data files are written here.
-			this.sAppPath = typeof(FormStatusReport).Assembly.Location;
-			sAppPath = sAppPath.Substring(0, sAppPath.LastIndexOf(@"\"));
+			// This is the folder holding the assembly. Report data files are written here.
+			this.sAppPath = System.IO.Path.GetDirectoryName(typeof(FormStatusReport).Assembly.Location);
 
 			oDA = DA;
 			m_oAllReports = null;
@@ -769,7 +767,7 @@ namespace ZALDETIA.SchedulerNET
 			// A fresh GUID names the data file in the assembly folder, so separate runs never
 			// share a file.
 			Guid oFileName = Guid.NewGuid();
-			this.m_sDataFile = sAppPath + @"\" + oFileName.ToString() + ".xml";
+			this.m_sDataFile = System.IO.Path.Combine(sAppPath, oFileName.ToString() + ".xml");
 
 			using (new ViewPerformanceTimer("btnOK_Click", "Finished creating report XML for status report"))
 			{

@@ -481,6 +481,7 @@ namespace ZALDETIA.SchedulerNET
         FilteredReport,
         WorkorderManagementPrintLabel = Labels,
         WorkOrderManagementCutListReport = CutList,
+        PackingSlipReport = PackingSlip,
     }
 
     /// <summary>

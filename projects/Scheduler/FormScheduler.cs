@@ -57,6 +57,7 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Bar Coding", "Scan Print Label", () => { FormScanLabelReportRevised form = new FormScanLabelReportRevised(); form.Initialize(m_oDataAccess, m_oConfig, TormeVex.Scheduling.ScheduledStatus.ProductionComplete, m_oAppObject); return form; });
             AddScreen("Bar Coding", "Rework", () => { FormReworkOrder form = new FormReworkOrder(); form.Initialize(m_oConfig, m_oAppObject, m_oDataAccess); return form; });
             AddScreen("Bar Coding", "Receive Returns", () => new FormScanReceiveReturns(m_oDataAccess));
+            AddScreen("Reports", "Status Report", () => new FormStatusReport(m_oDataAccess, m_oAppObject.User));
         }
 
         /// <summary>The entries, as "area/screen".</summary>
