@@ -182,10 +182,10 @@ namespace ZALDETIA.SchedulerNET.Shipping
 			string	fullPathToExe	= typeof( BaseShippingSearch ).Assembly.Location;
 			// Folder of the assembly that holds BaseShippingSearch, e.g. "C:\App\Shipping.dll"
 			// gives "C:\App". The GUID keeps each temporary file name unique.
-			string	strPath			= fullPathToExe.Substring( 0, fullPathToExe.LastIndexOf( '\\' ) );
+			string	strPath			= Path.GetDirectoryName( fullPathToExe );
 
 			//Create a temporary file name
-			string	strXMLFileName	= strPath + @"\" + System.Guid.NewGuid() + ".xml";
+			string	strXMLFileName	= Path.Combine( strPath, System.Guid.NewGuid() + ".xml" );
 			
 			//Get the current date
 			string	strNow			= DateTime.Now.ToShortDateString();

@@ -5,6 +5,8 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.ItemMasterControl;
 using ZALDETIA.SchedulerNET.BarCoding;
 using ZALDETIA.SchedulerNET.Invoicing;
+using ZALDETIA.SchedulerNET.ReportDataProvider;
+using ZALDETIA.SchedulerNET.Shipping;
 
 namespace ZALDETIA.SchedulerNET
 {
@@ -57,6 +59,15 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Bar Coding", "Scan Print Label", () => { FormScanLabelReportRevised form = new FormScanLabelReportRevised(); form.Initialize(m_oDataAccess, m_oConfig, TormeVex.Scheduling.ScheduledStatus.ProductionComplete, m_oAppObject); return form; });
             AddScreen("Bar Coding", "Rework", () => { FormReworkOrder form = new FormReworkOrder(); form.Initialize(m_oConfig, m_oAppObject, m_oDataAccess); return form; });
             AddScreen("Bar Coding", "Receive Returns", () => new FormScanReceiveReturns(m_oDataAccess));
+            AddScreen("Shipping", "Work Order Shipping Search", () =>
+            {
+                BaseShippingDataProvider provider = new BaseShippingDataProvider();
+                provider.Initialize(m_oDataAccess, m_oConfig);
+                BaseShippingModule module = new BaseShippingModule();
+                module.Initialize(m_oDataAccess, provider);
+                module.SearchWorkOrders();
+                return null;
+            });
             AddScreen("Reports", "Status Report", () => new FormStatusReport(m_oDataAccess, m_oAppObject.User));
         }
 
@@ -85,7 +96,7 @@ namespace ZALDETIA.SchedulerNET
             area.DropDownItems.Add(Name, null, (sender, e) => OpenScreen(key));
         }
 
-        /// <summary>Makes and initializes the screen of an entry and shows it; returns it (null when its Initialize refused to open it).</summary>
+        /// <summary>Makes and initializes the screen of an entry and shows it; returns it (null when its Initialize refused to open it, or when it ran as modal dialogs).</summary>
         public Control OpenScreen(string Key)
         {
             Control screen;

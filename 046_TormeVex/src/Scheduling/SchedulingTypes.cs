@@ -8,9 +8,9 @@ namespace TormeVex.Scheduling
     public enum BasicSearchTypes
     {
         /// <summary>
-        /// All applies no filter. Include and Exclude keep or drop the matching items.
+        /// None applies no filter. Include and Exclude keep or drop the matching items.
         /// </summary>
-        All = 0,
+        None = 0,
         Include = 1,
         Exclude = 2
     }
@@ -46,13 +46,14 @@ namespace TormeVex.Scheduling
     public enum ShipDateSearchTypes
     {
         /// <summary>
-        /// Only DateRange needs two dates. After and Before use one, and AnyDate and Today use
+        /// Only Range needs two dates. After, Before and Date use one, and AnyDate and Today use
         /// none.
         /// </summary>
         AnyDate = 0,
         Today = 1,
         After = 2,
         Before = 3,
-        DateRange = 4
+        Range = 4,
+        Date = 5
     }
 }

@@ -10,6 +10,7 @@ namespace TormeVex.Scheduling
 		InProduction = 0x1,
 		ShippedNotInvoiced = 0x2,
 		Invoiced = 0x3,
-		Canceled = 0x4
+		Canceled = 0x4,
+		Received = 0x5
 	}
 }

@@ -64,6 +64,12 @@ namespace ZALDETIA.SchedulerNET
             }
         }
 
+        /// <summary>As above, for a report of the model's default layout without scripts.</summary>
+        public bool DisplayReport(string Path, string ReportName, string XMLDefinition, string RecordSetPattern, ArrayList AllActiveReports)
+        {
+            return DisplayReport(Path, ReportName, XMLDefinition, RecordSetPattern, AllActiveReports, ActiveReportLayoutType.ActiveReportsTwo, null);
+        }
+
         private void Print()
         {
             m_oViewer.GetDocument().PrintDocument(true, false, false);

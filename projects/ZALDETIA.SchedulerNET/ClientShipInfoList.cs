@@ -1,0 +1,9 @@
+using System.Collections.Generic;
+
+namespace ZALDETIA.SchedulerNET
+{
+    /// <summary>The clients a shipping search may take or leave out (209's FormSearchShippingWO).</summary>
+    public class ClientShipInfoList : List<ClientShipInfo>
+    {
+    }
+}

@@ -1,0 +1,71 @@
+using System;
+using System.Collections;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using TormeVex;
+using TormeVex.Scheduling;
+using Xunit;
+using ZALDETIA.SchedulerNET.Shipping;
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    /// <summary>The shipping search's calls.</summary>
+    public partial class ScreenData
+    {
+        public WorkOrderList ShippingOrders = new WorkOrderList();
+
+        public override WorkOrderList SearchShippingWO(ShippingStatus Status, ShipDateSearchTypes ShipDateSearchType, ArrayList ShipDates,
+            BasicSearchTypes ClientSearchType, ClientShipInfoList Clients, BasicSearchTypes ShipZoneSearchType, ArrayList ShipZones)
+        {
+            Writes.Add("search " + Status + " " + ShipDateSearchType + " " + ShipDates.Count + " dates, clients " + ClientSearchType + ", zones " + ShipZoneSearchType);
+            return ShippingOrders;
+        }
+
+        public override ActiveReport[] GetShippingReports()
+        {
+            return new[] { new ActiveReport { Name = BaseShippingReportConst.SHIPPING }, new ActiveReport { Name = BaseShippingReportConst.PACKING_SLIP,
+                Definition = "<Report><Section Type=\"Detail\"><TextBox DataField=\"WorkOrderNumber\" /></Section></Report>", RecordSetPattern = "/PackingSlipReport/Orders/Order" } };
+        }
+    }
+
+    /// <summary>Shipping's work order shipping search and summary (209, with 282's BaseShippingModule).</summary>
+    public partial class ScreenTests
+    {
+        [Fact]
+        public void TheShippingSearchListsTheFoundWorkOrdersAndPrintsTheirPackingSlipByClientAndQuote()
+        {
+            m_oData.ShippingOrders.Add(new WorkOrder { WorkOrderNumber = "4002 1of1", QuoteNumber = "880", ShippingIntegrationID = "C-9", ShippingState = "MN" });
+            m_oData.ShippingOrders.Add(new WorkOrder { WorkOrderNumber = "4001 1of1", QuoteNumber = "870", ShippingIntegrationID = "C-2", ShippingState = "WI" });
+            string listed = null, data = null;
+
+            MessageBoxCloser.Answer(() => Assert.Null(m_oWindow.OpenScreen("Shipping/Work Order Shipping Search")), dialog =>
+            {
+                if (dialog is FormSearchShippingWO)
+                    Find<Button>(dialog, "btnSearch").PerformClick();
+                else if (dialog is FormWOShippingSummary)
+                {
+                    listed = string.Join(";", Find<ListView>(dialog, "lvWorkOrders").Items.Cast<ListViewItem>().Select(i => i.Text + " " + i.SubItems[5].Text));
+                    ToolBar toolBar = Find<ToolBar>(dialog, "tbWorkOrders");
+                    dialog.BeginInvoke((Action)(() =>
+                    {
+                        typeof(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(toolBar, new object[] { new ToolBarButtonClickEventArgs(toolBar.Buttons[2]) });
+                        dialog.Close();
+                    }));
+                    return DialogResult.None;
+                }
+                else if (dialog is FormSelectShippingReport)
+                    Find<ListView>(dialog, "listView1").Items[1].Selected = true;
+                else if (dialog is ReportViewer)
+                    data = File.ReadAllText(Directory.GetFiles(Path.GetDirectoryName(typeof(BaseShippingSearch).Assembly.Location), "*.xml")
+                        .Single(f => Guid.TryParse(Path.GetFileNameWithoutExtension(f), out Guid _)));
+                return DialogResult.OK;
+            });
+
+            Assert.Equal(new[] { "search Received Range 2 dates, clients None, zones None" }, m_oData.Writes);
+            Assert.Equal("4002 1of1 MN;4001 1of1 WI", listed);
+            Assert.True(data.IndexOf("4001 1of1") < data.IndexOf("4002 1of1"));
+        }
+    }
+}
