@@ -7,6 +7,7 @@ using ZALDETIA.SchedulerNET.BarCoding;
 using ZALDETIA.SchedulerNET.Invoicing;
 using ZALDETIA.SchedulerNET.ReportDataProvider;
 using ZALDETIA.SchedulerNET.Shipping;
+using ZALDETIA.SchedulerNET.ShippingRevised;
 
 namespace ZALDETIA.SchedulerNET
 {
@@ -68,6 +69,7 @@ namespace ZALDETIA.SchedulerNET
                 module.SearchWorkOrders();
                 return null;
             });
+            AddScreen("Shipping", "Drop ETA", () => { DropETAControl control = new DropETAControl(); control.Initialize(m_oAppObject, m_oDataAccess, Icon); return control; });
             AddScreen("Reports", "Status Report", () => new FormStatusReport(m_oDataAccess, m_oAppObject.User));
         }
 

@@ -67,5 +67,16 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal("4002 1of1 MN;4001 1of1 WI", listed);
             Assert.True(data.IndexOf("4001 1of1") < data.IndexOf("4002 1of1"));
         }
+
+        [Fact]
+        public void TheDropEtaScreenOpensOnTodaysRangeAndItsRefreshFailsWithoutTheSchedulerDatabase()
+        {
+            Control screen = m_oWindow.OpenScreen("Shipping/Drop ETA");
+
+            Assert.IsType<ZALDETIA.SchedulerNET.ShippingRevised.DropETAControl>(screen);
+            Assert.Equal(DateTime.Today, Find<DateTimePicker>(screen, "dtpFrom").Value);
+            Assert.Equal(DateTime.Today.AddDays(1).AddSeconds(-1), Find<DateTimePicker>(screen, "dtpTo").Value);
+            Assert.Throws<InvalidOperationException>(() => Find<ToolStrip>(screen, "toolStrip1").Items["btnRefresh"].PerformClick());
+        }
     }
 }
