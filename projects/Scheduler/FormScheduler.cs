@@ -5,6 +5,9 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.ItemMasterControl;
 using ZALDETIA.SchedulerNET.BarCoding;
 using ZALDETIA.SchedulerNET.Invoicing;
+using ZALDETIA.SchedulerNET.ReportDataProvider;
+using ZALDETIA.SchedulerNET.Shipping;
+using ZALDETIA.SchedulerNET.ShippingRevised;
 
 namespace ZALDETIA.SchedulerNET
 {
@@ -57,6 +60,17 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Bar Coding", "Scan Print Label", () => { FormScanLabelReportRevised form = new FormScanLabelReportRevised(); form.Initialize(m_oDataAccess, m_oConfig, TormeVex.Scheduling.ScheduledStatus.ProductionComplete, m_oAppObject); return form; });
             AddScreen("Bar Coding", "Rework", () => { FormReworkOrder form = new FormReworkOrder(); form.Initialize(m_oConfig, m_oAppObject, m_oDataAccess); return form; });
             AddScreen("Bar Coding", "Receive Returns", () => new FormScanReceiveReturns(m_oDataAccess));
+            AddScreen("Shipping", "Work Order Shipping Search", () =>
+            {
+                BaseShippingDataProvider provider = new BaseShippingDataProvider();
+                provider.Initialize(m_oDataAccess, m_oConfig);
+                BaseShippingModule module = new BaseShippingModule();
+                module.Initialize(m_oDataAccess, provider);
+                module.SearchWorkOrders();
+                return null;
+            });
+            AddScreen("Shipping", "Drop ETA", () => { DropETAControl control = new DropETAControl(); control.Initialize(m_oAppObject, m_oDataAccess, Icon); return control; });
+            AddScreen("Reports", "Status Report", () => new FormStatusReport(m_oDataAccess, m_oAppObject.User));
         }
 
         /// <summary>The entries, as "area/screen".</summary>
@@ -84,7 +98,7 @@ namespace ZALDETIA.SchedulerNET
             area.DropDownItems.Add(Name, null, (sender, e) => OpenScreen(key));
         }
 
-        /// <summary>Makes and initializes the screen of an entry and shows it; returns it (null when its Initialize refused to open it).</summary>
+        /// <summary>Makes and initializes the screen of an entry and shows it; returns it (null when its Initialize refused to open it, or when it ran as modal dialogs).</summary>
         public Control OpenScreen(string Key)
         {
             Control screen;
