@@ -22,6 +22,8 @@ namespace WeltaRiaEditor
         NumericValue,
         String,
         Number,
+        // 278, 271, 239: members of another version
+        Float = NumericValue,
     }
     
     /// <summary>
@@ -72,6 +74,21 @@ namespace WeltaRiaEditor
         PerWindowset,
         PerSash,
         None,
+        // 278, 271, 239: members of another version
+        Common,
+        StandardMull,
+        Glass = PerGlass,
+        IntermediateRail = PerIntermediateRail,
+        IntermediateStile = PerIntermediateStile,
+        Mull = PerMull,
+        Rail = PerRail,
+        Sash = PerSash,
+        Slab = PerSlab,
+        Stile = PerStile,
+        Unit = PerUnit,
+        UnitToUnitMull = PerUnitToUnitMull,
+        Windowset = PerWindowset,
+        WoodPanel = PerWoodPanel,
     }
     
     public enum PricingLookupQuestionTypes {
@@ -291,6 +308,8 @@ namespace WeltaRiaEditor
         Shower,
         PushOutAwning,
         TiltSingleSlider,
+        // 278, 271, 239: members of another version
+        None = NotSpecified,
     }
     
     /// <summary>
@@ -299,6 +318,8 @@ namespace WeltaRiaEditor
     public enum PromotionMultipleDiscountOptions {
         StackAsPercentages,
         SumValues,
+        // 278, 271, 239: members of another version
+        TakeFirstActivated,
     }
     
     public enum QuestionConditionTypes {
@@ -316,6 +337,21 @@ namespace WeltaRiaEditor
         And,
         IsOptionCollection,
         ValueNotInOptionCollection,
+        // 278, 271, 239: members of another version
+        Answer = MultiChoiceAnswer,
+        AnswerName = MultiChoiceAnswer,
+        Combo = MultiChoiceAnswer,
+        Decimal = FreeNumeric,
+        FloatValue = FreeNumeric,
+        FreeNumericAnswer = FreeNumeric,
+        FreeTextAnswer = FreeText,
+        FromList = MultiChoiceAnswer,
+        MultipleChoice = MultiChoiceAnswer,
+        NumericalComparison = FreeNumeric,
+        Quantity = FreeNumeric,
+        StringValue = FreeText,
+        Text = FreeText,
+        Value = FreeNumeric,
     }
     
     public enum QuestionExtraFieldType {
@@ -357,6 +393,9 @@ namespace WeltaRiaEditor
         Number,
         SingleEntry,
         TrueFalse,
+        // 278, 271, 239: members of another version
+        Cell,
+        Code,
     }
     
     public enum QuickCodeTypes {
@@ -453,6 +492,8 @@ namespace WeltaRiaEditor
         QuestionLabel,
         GridGroup,
         Product,
+        // 278, 271, 239: members of another version
+        ShapeGroup,
     }
     
     /// <summary>
@@ -467,6 +508,13 @@ namespace WeltaRiaEditor
         WidthBoth,
         HeightBoth,
         InterpolateWidthAndHeight,
+        // 278, 271, 239: members of another version
+        HeightThenInterpolate,
+        InterpolateAll,
+        InterpolateFirst,
+        InterpolateThenHeight,
+        InterpolateThenWidth,
+        WidthThenInterpolate,
     }
     
     public enum RuleLookupColumnTypes {
@@ -504,6 +552,22 @@ namespace WeltaRiaEditor
         ParametricParameterValue,
         SubRule,
         TemplateRule,
+        // 278, 271, 239: members of another version
+        BaseUnit,
+        BaseUnitWindowSet,
+        GAIDX,
+        GPIDX,
+        GeneralApplicationID,
+        GeneralProductID,
+        GlassAssm,
+        GlassPart,
+        MullATK,
+        NonDimensionalLookup,
+        PropertyIndex,
+        RangeLookup,
+        Subunit,
+        ParametricParameter = ParametricParameterValue,
+        Question = SimpleRuleQuestion,
     }
     
     public enum RuleLookupQuestionSource {
@@ -531,6 +595,9 @@ namespace WeltaRiaEditor
         LookupTable,
         Template,
         VariantRangeLookup,
+        // 278, 271, 239: members of another version
+        Direct,
+        None = NotSet,
     }
     
     public enum RuleLookupUseTypes {
@@ -577,6 +644,8 @@ namespace WeltaRiaEditor
         Profiles,
         SimpleStandardPart,
         WindowOrDoor,
+        // 278, 271, 239: members of another version
+        LimitationDimensionLookup,
     }
     
     /// <summary>
@@ -654,7 +723,32 @@ namespace WeltaRiaEditor
         CustomLimitation,
         SpecialLimitation,
         // 278, 271, 239: members of another version
+        Allow,
+        AllowByDefault,
+        AppendToEnumString,
+        Disallow,
+        GetQuestion,
+        NFRCConcatenateAttribute,
+        NFRCRemoveAttribute,
+        NFRCSetAttribute,
+        OverrideAnswer,
+        RemoveEnumString,
+        SetEnumString,
+        SetInitialValue,
+        SetPropertyForAnswer,
         GoToElseIf = Or,
+        AddToValue = PlusEquals,
+        DivideValue = DivideEquals,
+        Lock = QALock,
+        MultiplyValue = TimesEquals,
+        PrefixValue = QABOMPreface,
+        ReplaceValue = QABOMNewValue,
+        SetAsDefault = SetDefaultAnswer,
+        ShowAndLock = QAShowAndLock,
+        ShowAndUnlock = QAShowAndUnlock,
+        SubtractFromValue = MinusEquals,
+        SuffixValue = QABOMAppend,
+        Unlock = QAUnlock,
     }
     
     /// <summary>
@@ -672,6 +766,8 @@ namespace WeltaRiaEditor
         PolygonNotRectangle,
         None = NotSpecified,
         Polygonal = PolygonNotRectangle,
+        // 278, 271, 239: members of another version
+        NonRectangular,
     }
     
     public enum SimpleRuleQuestionTypes {
@@ -732,6 +828,36 @@ namespace WeltaRiaEditor
         Wrap,
         // 278, 271, 239: members of another version
         TemplateQuestionValue,
+        Answer,
+        Application,
+        Boolean,
+        Complete_Window_Glass_Name,
+        EMList,
+        ExtensionColor,
+        ExtensionPolymer,
+        General,
+        GeneralApplication,
+        GeneralProduct,
+        Grille,
+        GrilleAppCode,
+        GrilleAppPos,
+        GrilleProductBOM,
+        GrilleProductBOMCode,
+        MedicalHistory,
+        MullExtValue,
+        MullExtended,
+        Other,
+        ProductConfiguratorQuestion,
+        ProductTypeQuestion,
+        RequirementsPriceList,
+        Standard,
+        SubunitQuestion,
+        SubunitTypeQuestion,
+        UnitGrille,
+        WindowGroup,
+        WindowSet,
+        WindowSetQuestion,
+        WrappingDimension,
         WindowQuestionValue = WindowQuestion,
         WindowWrappingQuestionValue = WrappingQuestion,
         GrilleAppQuestionValue = GrilleAppQuestion,
@@ -742,6 +868,10 @@ namespace WeltaRiaEditor
         WindowDimensionValue = WindowDimension,
         WindowGroupDimensionValue = WindowGroupDimension,
         WindowSetDimensionValue = WindowSetDimension,
+        UnitDimension = WindowDimension,
+        UnitQuestion = WindowQuestion,
+        WrapQuestion = WrappingQuestion,
+        GALineItemQuestion = GrilleAppQuestion,
     }
     
     /// <summary>
@@ -955,9 +1085,25 @@ namespace WeltaRiaEditor
         EntryDoorSetColor,
         EntryDoorTempGuard,
         EntryDoorThreshold,
+        DefaultAnswer,
+        DisableAnswerList,
+        Drawing,
+        DrawingColorFinish,
+        GlassBead,
+        MainWindowFiltering,
+        SubunitFiltering,
+        ViewDictionary,
+        ViewQuestionAnswer,
+        WindowGroupCycle,
+        WindowIndividual,
+        WindowSetCycle,
+        WrappingActivation,
         WindowDrawing = DetailDrawing,
         WindowDrawingParametric = SwitchDrawingParametric,
         WindowDrawingParameters = SetDrawingParameterValue,
+        GlassImageLocation = EntryDoorGlassImageLocation,
+        WindowQuestionSetting = WindowQASetting,
+        Wrap = WrappingQAFilter,
     }
     
     /// <summary>
@@ -1014,6 +1160,24 @@ namespace WeltaRiaEditor
         PriceMod,
         SumCatalogList,
         None,
+        // 278, 271, 239: members of another version
+        SubWindowsGlassArea,
+        SubWindowsGlassFrontArea,
+        SubWindowsGlassPerimeter,
+        SubWindowsGlassRearArea,
+        SubWindowsGlassSquareTotalPerimeter,
+        SubWindowsPlenumArea,
+        UnitHeight,
+        UnitWidth,
+        WindowHeight,
+        WindowWidth,
+        DesignCallWidth = CallWidth,
+        NumberOfGothicLites = GothicLites,
+        NumberOfLites = TotalLites,
+        NumberOfRadiusLites = RadiusLites,
+        NumberOfRectangleLites = RectangleLites,
+        NumberOfSpiderLites = SpiderLites,
+        NumberOfSpokeLites = SpokeLites,
     }
     
     /// <summary>
@@ -1123,6 +1287,15 @@ namespace WeltaRiaEditor
         SubUnitTemplate,
         Window,
         WindowSet,
+        // 278, 271, 239: members of another version
+        BasePrice,
+        BasePriceType,
+        ProductConfigurator,
+        StyleType,
+        BaseUnit = BaseProductType,
+        PriceConfiguration = ProductConfiguration,
+        SeriesCode = Series,
+        SubunitType = SubUnitType,
     }
     
     /// <summary>

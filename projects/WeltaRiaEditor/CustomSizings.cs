@@ -2,14 +2,16 @@ namespace WeltaRiaEditor
 {
     public enum CustomSizings
     {
-        Height,
-        NoCustomSizing,
-        NoValue,
-        None,
-        NotSet,
-        NotSpecified,
-        Undefined,
-        Width,
-        WidthHeight
+        // The generated scripts number a unit's call sizing 1 to 4 (271's InitOtherFields) and the
+        // descriptions read 0 as no sizing condition (277's CoreRoutines).
+        NotSpecified = 0,
+        NoCustomSizing = 1,
+        Width = 2,
+        Height = 3,
+        WidthHeight = 4,
+        NoValue = NotSpecified,
+        None = NotSpecified,
+        NotSet = NotSpecified,
+        Undefined = NotSpecified
     }
 }

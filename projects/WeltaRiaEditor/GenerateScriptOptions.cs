@@ -12,5 +12,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
         public bool GenerateAllDrawing { get; set; }
         public bool GenerateEDMLModels { get; set; }
         public bool GenerateLimitations { get; set; }
+        /// <summary>Lines a generated rule routine may reach before the generator splits it into sub-routines (0: never split).</summary>
+        public int TargetLinesPerGeneratedSubroutine { get; set; }
     }
 }

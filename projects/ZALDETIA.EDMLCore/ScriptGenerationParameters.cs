@@ -3,6 +3,13 @@ namespace WeltaRia
     /// <summary>The PK version's script generation choices that the EDML models and the rule checks (277) read.</summary>
     public class ScriptGenerationParameters
     {
+        /// <summary>For the standard PK version the data access reports (271's script generator, 036): the version-gated choices stay off.</summary>
+        public ScriptGenerationParameters(string standardPKVersion)
+        {
+            System.Version version;
+            StandardPKVersion = System.Version.TryParse(standardPKVersion, out version) ? version : null;
+        }
+
         public bool ValidVersionForEDMLScriptReduction { get; set; }
         public bool ValidVersionForEDMLScriptReductionV2 { get; set; }
         public bool ValidVersionForModelGetChildModelsFunction { get; set; }

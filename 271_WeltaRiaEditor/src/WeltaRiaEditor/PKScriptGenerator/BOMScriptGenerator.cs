@@ -1021,7 +1021,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
 			// Rounding is written only when both a direction and a non-zero precision are set. A
 			// precision of zero disables it even when a direction is chosen.
-			bool bWillRound = (oActionInformation.RoundingDirection != RoundingDirectionsApplication.Nothing && oActionInformation.RoundingPrecision != 0);
+			bool bWillRound = (oActionInformation.RoundingDirection != RoundingDirectionsApplication.None && oActionInformation.RoundingPrecision != 0);
 			bool bDecimalVarsUsed = false;
 
 			bool formatAsSingleComparison = !string.IsNullOrEmpty(m_sStdPKVersion)

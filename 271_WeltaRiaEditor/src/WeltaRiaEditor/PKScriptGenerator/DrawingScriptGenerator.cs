@@ -745,16 +745,16 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     // assignment.
                     switch (action.Action)
                     {
-                        case SRActions.Increase_Value: // ADD_TO
+                        case SRActions.DrawingParameterIncrease: // ADD_TO
                             boType = CodeBinaryOperatorType.Add;
                             break;
-                        case SRActions.Decrease_Value: // SUBTRACT_FROM
+                        case SRActions.DrawingParameterDecrease: // SUBTRACT_FROM
                             boType = CodeBinaryOperatorType.Subtract;
                             break;
-                        case SRActions.Divide_Value: // DIVIDE_BY
+                        case SRActions.DrawingParameterDivide: // DIVIDE_BY
                             boType = CodeBinaryOperatorType.Divide;
                             break;
-                        case SRActions.Multiply_Value: // MULTIPLY_BY
+                        case SRActions.DrawingParameterMultiply: // MULTIPLY_BY
                             boType = CodeBinaryOperatorType.Multiply;
                             break;
                         default: // SET_TO
@@ -807,9 +807,9 @@ namespace WeltaRiaEditor.PKScriptGenerator
             // token later used by Split.
             string sSep = " & " + SimpleRuleScriptGenerator.StringInQuotes("||") + " & ";
             string sColPath = string.Empty;
-            ScriptVariable sv_Attr1 = new ScriptVariable(VAR_ATTR1, "String");
-            ScriptVariable sv_Attr2 = new ScriptVariable(VAR_ATTR2, "String");
-            ScriptVariable sv_Attr3 = new ScriptVariable(VAR_ATTR3, "String");
+            ScriptVariable sv_Attr1 = new ScriptVariable(VAR_ATTR1, "String", null, null);
+            ScriptVariable sv_Attr2 = new ScriptVariable(VAR_ATTR2, "String", null, null);
+            ScriptVariable sv_Attr3 = new ScriptVariable(VAR_ATTR3, "String", null, null);
             int iParameterColumnCount = 0;
             CodeStatementCollection ifSubStatements = new CodeStatementCollection();
             CodeStatementCollection colTempSubStatements = new CodeStatementCollection();
@@ -827,7 +827,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     #region Get Column String Value from variable
                     switch (rlc.ColumnType)
                     {
-                        case RuleLookupColumnTypes.TemplatePropertyValue:
+                        case RuleLookupColumnTypes.Template:
                             switch (rlc.TemplateType)
                             {
                                 case TemplateTypes.BaseProductType:
@@ -916,7 +916,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                                     sCol = GetRuleLookupColumnDimensionValue(oLookupTable, rlc);
                                     break;
 
-                                case SimpleRuleQuestionTypes.Undefined:
+                                case SimpleRuleQuestionTypes.NotSet:
                                     throw new ApplicationException("Lookup table " + oLookupTable.Name + " does not have a question");
 
                                 default:

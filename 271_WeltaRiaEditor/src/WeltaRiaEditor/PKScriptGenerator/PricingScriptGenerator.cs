@@ -148,7 +148,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
             sbFunctionHeaderScript.AppendLine(m_sIndent + "Public Function " + sMethodName + "() As Integer");
             IncreaseIndent();
-            RuleDefinitionList rules = _dataAccess.GetFullRules(SimpleRuleTypes.PriceBook, pbook.ID, -1);
+            RuleDefinitionList rules = _dataAccess.GetFullRules(SimpleRuleTypes.SwitchPriceBook, pbook.ID, -1);
             // Rules are generated into a separate builder before the header. Generation is what
             // sets the Used flags, which the header reads to decide which props to declare.
             PreprocessRules(rules);
@@ -764,27 +764,27 @@ namespace WeltaRiaEditor.PKScriptGenerator
             // other action leaves sOperator null, so fVal simply replaces the stored value.
             switch (ruleAction.Action)
             {
-                case SRActions.Multiply:
+                case SRActions.TimesEquals:
                     sOperator = "*";
                     break;
-                case SRActions.Divide:
+                case SRActions.DivideEquals:
                     sOperator = "/";
                     break;
-                case SRActions.Add:
+                case SRActions.PlusEquals:
                     sOperator = "+";
                     break;
-                case SRActions.Subtract:
+                case SRActions.MinusEquals:
                     sOperator = "-";
                     break;
-                case SRActions.AddQuantity:
+                case SRActions.PlusQuantity:
                     bQuantity = true;
                     sOperator = "+";
                     break;
-                case SRActions.SubtractQuantity:
+                case SRActions.MinusQuantity:
                     bQuantity = true;
                     sOperator = "-";
                     break;
-                case SRActions.MultiplyQuantity:
+                case SRActions.TimesQuantity:
                     bQuantity = true;
                     sOperator = "*";
                     break;
@@ -817,7 +817,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
             // Rounding happens after combining, so the stored value is rounded rather than the
             // rule's source value.
-            if (ruleAction.RoundingDirection != RoundingDirectionsApplication.DontRound)
+            if (ruleAction.RoundingDirection != RoundingDirectionsApplication.None)
             {
                 sb.Append(m_sIndent + "fVal = Round(fVal");
                 sb.Append(", " + FloatConstant(ruleAction.RoundingPrecision) + ", RoundingDirections.");
@@ -1166,7 +1166,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                         throw new NotSupportedException("Subunit dimensions are not supported by your version of the standard PK libraries. Contact FENMERO to get an updated version of the standard PK.");
                     sb.AppendLine(m_sIndent + VAR_PRICEVAL + " = subPMC.ContainingUnit.Height");
                     break;
-                case StandardCalculations.SubUnitFaceDimension:
+                case StandardCalculations.SubUnitFace:
                     if (!PriceMod.IsSubUnitMod(TargetPriceMod.Type))
                         throw new NotSupportedException("Subunit face dimension cannot be used to set a " + PriceMod.GetPriceModTypeDisplayNameLowerCase(TargetPriceMod.Type) + " price modifier " + TargetPriceMod.Name);
                     if (!this.SupportsSubUnitDimensions())
@@ -1188,9 +1188,9 @@ namespace WeltaRiaEditor.PKScriptGenerator
                         throw new NotSupportedException("Full wrapping / window group dimensions are not supported by your version of the standard PK libraries. Contact FENMERO to get an updated version of the standard PK.");
                     sb.AppendLine(m_sIndent + VAR_PRICEVAL + " = GetWindowGroupHeight()");
                     break;
-                case StandardCalculations.RoughOpeningHeight:
+                case StandardCalculations.ROHeight:
                     throw new NotImplementedException("Rough opening width and height have not been implemented.");
-                case StandardCalculations.RoughOpeningWidth:
+                case StandardCalculations.ROWidth:
                     throw new NotImplementedException("Rough opening width and height have not been implemented.");
                 case StandardCalculations.NumberOfLites:
                 case StandardCalculations.NumberOfRectangleLites:
@@ -1478,7 +1478,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                                 // Number answers are turned into text with invariant culture and
                                 // "R" format. This way the key matches the table whatever the
                                 // regional settings, for example 1.5 and not "1,5".
-                                if (vValueVariable.QuestionConditionType == QuestionConditionTypes.Number)
+                                if (vValueVariable.QuestionConditionType == QuestionConditionTypes.FreeNumeric)
                                 {
                                     // Make sure this converts numbers from regional settings back to invariant before comparison.
                                     sLText += ".ToString(\"R\", System.Globalization.CultureInfo.InvariantCulture)";

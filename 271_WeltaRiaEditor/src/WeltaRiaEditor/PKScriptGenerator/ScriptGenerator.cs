@@ -115,7 +115,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     // BOM rule types are generated.
                     bool validVersionForExtraTypes = (standardVersion != null) && ApplicationVersioning.VersionGreaterThanOrEqualTo(standardVersion, ApplicationVersioning.CreateVersionFromText("3.5.1013.0"));
                     bool validVersionForFrameMaterialRules = (standardVersion != null) && ApplicationVersioning.VersionGreaterThanOrEqualTo(standardVersion, ApplicationVersioning.CreateVersionFromText("3.5.1015.0"));
-                    SimpleRuleTypes PKType = SimpleRuleTypes.None;
+                    SimpleRuleTypes PKType = SimpleRuleTypes.NotSet;
 
                     List<ScriptComponent> bomRules = new List<ScriptComponent>();
                     ThrowMessageEvent(Strings.ObtainingBomExclusionRules);

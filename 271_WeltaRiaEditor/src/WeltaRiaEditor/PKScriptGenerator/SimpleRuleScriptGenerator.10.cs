@@ -104,7 +104,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 paramName = "param",
                 conditionClass = "CustomWindowAnswersDisplayPropertyOverridesConditionParam",
                 actionClass = "CustomWindowAnswersDisplayPropertyOverridesActionParam",
-                SimpleRuleType = SimpleRuleTypes.WindowAnswerDisplayPropertyOverrides,
+                SimpleRuleType = SimpleRuleTypes.WindowAnswersDisplayPropertyOverride,
                 useWindowParam = true
             };
 
@@ -123,7 +123,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 paramName = "param",
                 conditionClass = "CustomWrappingAnswersDisplayPropertyOverridesConditionParam",
                 actionClass = "CustomWrappingAnswersDisplayPropertyOverridesActionParam",
-                SimpleRuleType = SimpleRuleTypes.WrapAnswerDisplayPropertyOverrides,
+                SimpleRuleType = SimpleRuleTypes.WrappingAnswersDisplayPropertyOverride,
                 useWrapParam = true
             };
 
@@ -142,7 +142,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 paramName = "param",
                 conditionClass = "CustomGrilleAppPatternDisplayPropertyOverridesConditionParam",
                 actionClass = "CustomGrilleAppPatternDisplayPropertyOverridesActionParam",
-                SimpleRuleType = SimpleRuleTypes.GrillePatternAnswerDisplayPropertyOverrides,
+                SimpleRuleType = SimpleRuleTypes.GrilleAppPatternDisplayPropertyOverride,
                 useGPParam = true,
                 useGAParam = true,
                 useWindowParam = true
@@ -162,7 +162,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 paramName = "param",
                 conditionClass = "CustomGrilleAppAnswersDisplayPropertyOverridesConditionParam",
                 actionClass = "CustomGrilleAppAnswersDisplayPropertyOverridesActionParam",
-                SimpleRuleType = SimpleRuleTypes.GrilleAppAnswerDisplayPropertyOverrides,
+                SimpleRuleType = SimpleRuleTypes.GrilleApplicationAnswersDisplayPropertyOverride,
                 useGAParam = true,
                 useWindowParam = true
             };
@@ -361,7 +361,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
             m_sCustomConditionParams = "new CustomWindowStepsConditionParam(SourceWindow)";
             m_CustomCalculationContainer = m_WindowVariables;
 
-            RuleDefinitionList oRuleDefinitions = _dataAccess.GetFullRules(SimpleRuleTypes.WindowStepDefinition);
+            RuleDefinitionList oRuleDefinitions = _dataAccess.GetFullRules(SimpleRuleTypes.Steps);
 
             PreprocessRules(oRuleDefinitions);
 

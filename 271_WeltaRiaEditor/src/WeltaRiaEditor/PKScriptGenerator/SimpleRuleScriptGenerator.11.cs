@@ -82,10 +82,10 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 base.CreateBodyInitializeVariables(script);
 
                 // if the any shape groups are used, then define initialize them
-                ScriptVariable svNonRectangluar = this.FindVariable(WindowInfo.VAR_SHAPEGROUP_NONRECT);
-                ScriptVariable svPolygon = this.FindVariable(WindowInfo.VAR_SHAPEGROUP_POLY);
-                ScriptVariable svRadius = this.FindVariable(WindowInfo.VAR_SHAPEGROUP_RADIUS);
-                ScriptVariable svGenShapeType = this.FindVariable(WindowInfo.VAR_SHAPETYPE_STRING);
+                ScriptVariable svNonRectangluar = this.FindVariable(VAR_SHAPEGROUP_NONRECT);
+                ScriptVariable svPolygon = this.FindVariable(VAR_SHAPEGROUP_POLY);
+                ScriptVariable svRadius = this.FindVariable(VAR_SHAPEGROUP_RADIUS);
+                ScriptVariable svGenShapeType = this.FindVariable(VAR_SHAPETYPE_STRING);
                 // The general shape is computed once and shared by every shape group flag. It is
                 // only declared when at least one of them is used, which keeps iGenShape from
                 // being declared in scripts that do not need it.
@@ -290,7 +290,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 // lookup is also skipped for this case.
                 if (qlv.GroupBackendName == "GPQA" && qlv.VariableType == "Glass")
                 {
-                    ScriptVariable svGlassList = FindVariable(WindowInfo.VAR_GLASS_LIST);
+                    ScriptVariable svGlassList = FindVariable(VAR_GLASS_LIST);
                     // The Count check keeps index 0 from being read on an empty glass list.
                     script.AppendLine(this.m_sIndent + "If " + svGlassList.VariableName + ".Count > 0 Then");
                     script.AppendLine(this.m_sIndent + "    " + qlv.VariableName + " = " + svGlassList.VariableName + "(0)");
@@ -596,13 +596,13 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     // comparison has already been written.
                     if (filterRule.ProductType != ProductTypes.NotSpecified)
                     {
-                        isFirstCondition = CreateScriptForWindowLevelConditionTarget(script, WindowInfo.VAR_PTYPE, ConditionTypes.Equal, filterRule, !isFirstCondition, ref filterCausesRecursion);
+                        isFirstCondition = CreateScriptForWindowLevelConditionTarget(script, VAR_PTYPE, ConditionTypes.Equal, filterRule, !isFirstCondition, ref filterCausesRecursion);
                     }
                     // A null or empty sub-unit name adds no filter, so every window of the loop is
                     // tested.
                     if (!string.IsNullOrEmpty(filterRule.SubUnitName))
                     {
-                        isFirstCondition = CreateScriptForWindowLevelConditionTarget(script, WindowInfo.VAR_SUNAME, ConditionTypes.Equal, filterRule, !isFirstCondition, ref filterCausesRecursion);
+                        isFirstCondition = CreateScriptForWindowLevelConditionTarget(script, VAR_SUNAME, ConditionTypes.Equal, filterRule, !isFirstCondition, ref filterCausesRecursion);
                     }
                 }
                 if (isFirstCondition)
@@ -625,7 +625,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 // Then and is responsible for the matching DecreaseIndent.
                 if (!firstCondition)
                 {
-                    script.Append(WindowInfo.AND_SCRIPT);
+                    script.Append(AND_SCRIPT);
                 }
                 else
                 {
@@ -640,10 +640,10 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 string strComparison = string.Empty;
                 switch (targetType)
                 {
-                    case WindowInfo.VAR_SHAPEGROUP_RADIUS:
+                    case VAR_SHAPEGROUP_RADIUS:
                         script.Append(GenerateSingleConditionComparisonScript(conditionType, "SharedLibrary.GetGeneralShape(oW.Shape)", "GeneralShapeTypes.Radius"));
                         return true;
-                    case WindowInfo.VAR_SHAPEGROUP_POLY:
+                    case VAR_SHAPEGROUP_POLY:
                         // For a negative condition, the two comparisons are joined with AND so
                         // that the result means neither polygon nor rectangle. For a positive
                         // condition, they are joined with OR. The opening parentheses in the left
@@ -653,56 +653,56 @@ namespace WeltaRiaEditor.PKScriptGenerator
                                                             GenerateSingleConditionComparisonScript(conditionType, "(SharedLibrary.GetGeneralShape(oW.Shape)", "GeneralShapeTypes.Rectangle)") + ")";
                         script.Append(strPolyGeneratedCode);
                         return true;
-                    case WindowInfo.VAR_SHAPEGROUP_NONRECT:
+                    case VAR_SHAPEGROUP_NONRECT:
                         script.Append(GenerateSingleConditionComparisonScript(conditionType, "SharedLibrary.GetGeneralShape(oW.Shape)", "GeneralShapeTypes.Polygon"));
                         return true;
-                    case WindowInfo.VAR_SHAPETYPE_STRING:
+                    case VAR_SHAPETYPE_STRING:
                         script.Append(GenerateSingleConditionComparisonScript(conditionType, "SharedLibrary.GetGeneralShape(oW.Shape).ToString()", StringInQuotes(windowLevelRule.RuleConditionSearchString)));
                         return true;
-                    case WindowInfo.VAR_PTYPE:
+                    case VAR_PTYPE:
                         script.Append(GenerateSingleConditionComparisonScript(conditionType, "oW.ProductType", "ProductTypes." + windowLevelRule.ProductType.ToString()));
                         return true;
-                    case WindowInfo.VAR_PTYPE_STRING:
+                    case VAR_PTYPE_STRING:
                         script.Append(GenerateSingleConditionComparisonScript(conditionType, "oW.ProductType.ToString()", StringInQuotes(windowLevelRule.RuleConditionSearchString)));
                         return true;
-                    case WindowInfo.VAR_BASEPTYPE:
+                    case VAR_BASEPTYPE:
                         script.Append(GenerateSingleConditionComparisonScript(conditionType, "oW.BaseProductType", "ProductTypes." + windowLevelRule.BaseProductType.ToString()));
                         return true;
-                    case WindowInfo.VAR_BASEPTYPE_STRING:
+                    case VAR_BASEPTYPE_STRING:
                         script.Append(GenerateSingleConditionComparisonScript(conditionType, "oW.BaseProductType.ToString()", StringInQuotes(windowLevelRule.RuleConditionSearchString)));
                         return true;
-                    case WindowInfo.VAR_SHAPE:
+                    case VAR_SHAPE:
                         script.Append(GenerateSingleConditionComparisonScript(conditionType, "oW.Shape", "WindowTypes." + windowLevelRule.Shape.ToString()));
                         return true;
-                    case WindowInfo.VAR_SHAPE_STRING:
+                    case VAR_SHAPE_STRING:
                         script.Append(GenerateSingleConditionComparisonScript(conditionType, "oW.Shape.ToString()", StringInQuotes(windowLevelRule.RuleConditionSearchString)));
                         return true;
-                    case WindowInfo.VAR_SERIES:
+                    case VAR_SERIES:
                         script.Append(GenerateSingleConditionComparisonScript(conditionType, "oW.SeriesID", windowLevelRule.SeriesID.ToString()));
                         return true;
-                    case WindowInfo.VAR_SERIES_STRING:
+                    case VAR_SERIES_STRING:
                         script.Append(GenerateSingleConditionComparisonScript(conditionType, "oW.SeriesName", StringInQuotes(windowLevelRule.RuleConditionSearchString)));
                         return true;
-                    case WindowInfo.VAR_PCONF:
+                    case VAR_PCONF:
                         script.Append(GenerateSingleConditionComparisonScript(conditionType, "oW.ProductConfiguration", "ProductConfigurations." + windowLevelRule.ProductConfiguration.ToString()));
                         return true;
-                    case WindowInfo.VAR_PRODUCTCONFIGURATION_STRING:
+                    case VAR_PRODUCTCONFIGURATION_STRING:
                         script.Append(GenerateSingleConditionComparisonScript(conditionType, "oW.ProductConfiguration.ToString()", StringInQuotes(windowLevelRule.RuleConditionSearchString)));
                         return true;
-                    case WindowInfo.VAR_WINLOC:
+                    case VAR_WINLOC:
                         // if reading from a unit grille location, we have to grab it directly - the variable is not set on the unit because we want to use the main window's value
                         if (this.SubUnitConditionUsesUnitGrilles && filterCausesRecursion)
                             script.Append(GenerateSingleConditionComparisonScript(conditionType, "oW.GetMainWindow().WindowLocation", "StandardWindowLocations." + windowLevelRule.WindowLocation.ToString()));
                         else
                             script.Append(GenerateSingleConditionComparisonScript(conditionType, "oW.WindowLocation", "StandardWindowLocations." + windowLevelRule.WindowLocation.ToString()));
                         return true;
-                    case WindowInfo.VAR_SUTYPE:
+                    case VAR_SUTYPE:
                         script.Append(GenerateSingleConditionComparisonScript(conditionType, "oW.SubUnitType", "SubUnitTypes." + windowLevelRule.SubUnitType.ToString()));
                         return true;
-                    case WindowInfo.VAR_SUTYPE_STRING:
+                    case VAR_SUTYPE_STRING:
                         script.Append(GenerateSingleConditionComparisonScript(conditionType, "oW.SubUnitType.ToString()", StringInQuotes(windowLevelRule.RuleConditionSearchString)));
                         return true;
-                    case WindowInfo.VAR_SUNAME:
+                    case VAR_SUNAME:
                         // The rule's sub-unit name is used when it is set. Otherwise the search
                         // string is used, so the same case can serve both as a filter and as a
                         // target.
@@ -713,7 +713,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                         // matters.
                         filterCausesRecursion = true;
                         return true;
-                    case WindowInfo.VAR_GAI:
+                    case VAR_GAI:
                         string strWindow;
                         // The grille app is read from the parent only when sub-unit conditions use
                         // unit grilles and a sub-unit name filter came earlier. Otherwise it is
@@ -726,14 +726,14 @@ namespace WeltaRiaEditor.PKScriptGenerator
                         // app fails the comparison and does not throw.
                         script.Append(strWindow + " IsNot Nothing AndAlso " + GenerateSingleConditionComparisonScript(conditionType, strWindow + ".GAI", windowLevelRule.Source.AnswerValue));
                         return true;
-                    case WindowInfo.VAR_GA_STRING:
+                    case VAR_GA_STRING:
                         if (this.SubUnitConditionUsesUnitGrilles && filterCausesRecursion)
                             strWindow = "oW.GetGrilleAppFromThisOrParent()";
                         else
                             strWindow = "oW.Grilleapp";
                         script.Append(strWindow + " IsNot Nothing AndAlso " + GenerateSingleConditionComparisonScript(conditionType, strWindow + ".DisplayName", StringInQuotes(windowLevelRule.RuleConditionSearchString)));
                         return true;
-                    case WindowInfo.VAR_GPI:
+                    case VAR_GPI:
                         // Here only the recursion flag is checked, not
                         // SubUnitConditionUsesUnitGrilles. This branch differs from the grille app
                         // and pattern string branches.
@@ -743,7 +743,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                             strWindow = "oW.Grillepattern";
                         script.Append(strWindow + " IsNot Nothing AndAlso " + GenerateSingleConditionComparisonScript(conditionType, strWindow + ".GPI", windowLevelRule.Source.AnswerValue));
                         return true;
-                    case WindowInfo.VAR_GP_STRING:
+                    case VAR_GP_STRING:
                         if (this.SubUnitConditionUsesUnitGrilles && filterCausesRecursion)
                             strWindow = "oW.GetGrillePatternFromThisOrParent()";
                         else
@@ -752,68 +752,68 @@ namespace WeltaRiaEditor.PKScriptGenerator
                         return true;
 
                     // window set
-                    case WindowInfo.VAR_WSBASEPTYPE:
+                    case VAR_WSBASEPTYPE:
                         strComparison = "windowset base product type";
                         break;
-                    case WindowInfo.VAR_WSBASEPTYPE_STRING:
+                    case VAR_WSBASEPTYPE_STRING:
                         strComparison = "windowset base product type search";
                         break;
-                    case WindowInfo.VAR_WSPTYPE:
+                    case VAR_WSPTYPE:
                         strComparison = "windowset product type";
                         break;
-                    case WindowInfo.VAR_WSPTYPE_STRING:
+                    case VAR_WSPTYPE_STRING:
                         strComparison = "windowset product type search";
                         break;
-                    case WindowInfo.VAR_WSSHAPE:
+                    case VAR_WSSHAPE:
                         strComparison = "windowset shape";
                         break;
-                    case WindowInfo.VAR_WSSHAPE_STRING:
+                    case VAR_WSSHAPE_STRING:
                         strComparison = "windowset shape search";
                         break;
-                    case WindowInfo.VAR_WS_SHAPEGROUP_RADIUS:
-                    case WindowInfo.VAR_WS_SHAPEGROUP_POLY:
-                    case WindowInfo.VAR_WS_SHAPEGROUP_NONRECT:
+                    case VAR_WS_SHAPEGROUP_RADIUS:
+                    case VAR_WS_SHAPEGROUP_POLY:
+                    case VAR_WS_SHAPEGROUP_NONRECT:
                         strComparison = "windowset shape group";
                         break;
-                    case WindowInfo.VAR_WSSHAPETYPE_STRING:
+                    case VAR_WSSHAPETYPE_STRING:
                         strComparison = "windowset shape group search";
                         break;
-                    case WindowInfo.VAR_WSSERIES: 
+                    case VAR_WSSERIES: 
                         strComparison = "windowset series";
                         break;
-                    case WindowInfo.VAR_WSSERIES_STRING: 
+                    case VAR_WSSERIES_STRING: 
                         strComparison = "windowset series search";
                         break;
-                    case WindowInfo.VAR_WSPCONF:
+                    case VAR_WSPCONF:
                         strComparison = "windowset product configuration";
                         break;
-                    case WindowInfo.VAR_WSPRODUCTCONFIGURATION_STRING:
+                    case VAR_WSPRODUCTCONFIGURATION_STRING:
                         strComparison = "windowset product configuration search";
                         break;
 
                     // window group
-                    case WindowInfo.VAR_MULLOPTION:
+                    case VAR_MULLOPTION:
                         strComparison = "mull option";
                         break;
-                    case WindowInfo.VAR_MULLORIENTATION: 
+                    case VAR_MULLORIENTATION: 
                         strComparison = "mull orientation";
                         break;
-                    case WindowInfo.VAR_MULLTYPE:
+                    case VAR_MULLTYPE:
                         strComparison = "mull type";
                         break;
-                    case WindowInfo.VAR_WRAPWIDTH:
+                    case VAR_WRAPWIDTH:
                         strComparison = "wrapping width";
                         break;
-                    case WindowInfo.VAR_WRAPHEIGHT:
+                    case VAR_WRAPHEIGHT:
                         strComparison = "wrapping height";
                         break;
-                    case WindowInfo.VAR_WGWIDTH:
+                    case VAR_WGWIDTH:
                         strComparison = "windowgroup width";
                         break;
-                    case WindowInfo.VAR_WGHEIGHT:
+                    case VAR_WGHEIGHT:
                         strComparison = "windowgroup height";
                         break;
-                    case WindowInfo.VAR_CSIZING:
+                    case VAR_CSIZING:
                         strComparison = "custom sizing";
                         break;
                 }

@@ -26,7 +26,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
             m_CustomCalculationContainer = m_WindowVariables;
 
             // Get all the question setting rule definitions, including all the conditions and actions
-            RuleDefinitionList rules = _dataAccess.GetFullRules(SimpleRuleTypes.GrilleAppQuestionAccessSetting);
+            RuleDefinitionList rules = _dataAccess.GetFullRules(SimpleRuleTypes.GrilleAppQASetting);
 
             // Preprocessing runs before the version check so that disabled items and empty groups
             // are gone; rules.Count below then counts only rules that would generate script, and
@@ -162,7 +162,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
             Clear("GAD");
 
             // Get all the grille app default rule definitions, including all the conditions and actions
-            RuleDefinitionList rules = _dataAccess.GetFullRules(SimpleRuleTypes.GrilleAppAnswerDefaulting);
+            RuleDefinitionList rules = _dataAccess.GetFullRules(SimpleRuleTypes.GrilleAppQADefault);
 
             PreprocessRules(rules);
 
@@ -345,7 +345,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
             m_sCustomActionParams = "new CustomGrilleFilterActionParam(" + PARAM_WINDOW + ")";
 
             // Get all the grille app and pattern filter rule definitions, including all the conditions and actions
-            RuleDefinitionList rules = _dataAccess.GetFullRules(SimpleRuleTypes.GrilleAppAndPatternFiltering);
+            RuleDefinitionList rules = _dataAccess.GetFullRules(SimpleRuleTypes.GrilleAppAndPatternFilter);
 
             PreprocessRules(rules);
 
@@ -626,7 +626,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
             {
                 sb.AppendLine(m_sIndent + "oWindow.ProductType = ProductTypes." + ruleDef.ActionInformation.TargetProductType.ToString());
             }
-            if (ruleDef.ActionInformation.TargetShape != WindowTypes.NotSpecified)
+            if (ruleDef.ActionInformation.TargetShape != WindowTypes.NotSet)
             {
                 sb.AppendLine(m_sIndent + "oWindow.Shape = WindowTypes." + ruleDef.ActionInformation.TargetShape.ToString());
             }

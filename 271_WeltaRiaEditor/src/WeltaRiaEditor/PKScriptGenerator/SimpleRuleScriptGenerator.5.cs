@@ -87,7 +87,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     script.Append(sv.FullVariableName + " " + GetConditionTypeCharacter(conditionType) + " ProductTypes." + rule.BaseProductType.ToString());
                 }
             }
-            if (rule.Shape != WindowTypes.Undefined)
+            if (rule.Shape != WindowTypes.NotSet)
             {
                 script.Append(AND_SCRIPT);
                 conditionType = rule.ConditionTypes.ShapeCondition;
@@ -133,7 +133,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     script.Append(sv.FullVariableName + " " + GetConditionTypeCharacter(conditionType) + " " + rule.SeriesID.ToString());
                 }
             }
-            if (rule.ProductConfiguration != ProductConfigurations.Unknown)
+            if (rule.ProductConfiguration != SimpleRule.PCONF_NULL)
             {
                 script.Append(AND_SCRIPT);
                 conditionType = rule.ConditionTypes.ProductConfigurationCondition;
@@ -158,7 +158,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
             // Window location has no window set variant. It always reads the unit or subunit
             // variables.
-            if (rule.WindowLocation != StandardWindowLocations.Undefined)
+            if (rule.WindowLocation != StandardWindowLocations.NotSpecified)
             {
                 script.Append(AND_SCRIPT);
                 conditionType = rule.ConditionTypes.WindowLocationCondition;
@@ -185,7 +185,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 script.Append(sv.FullVariableName + " " + GetConditionTypeCharacter(conditionType) + " " + ((int)rule.CustomSizing).ToString());
             }
 
-            if (rule.SubUnitType != SubUnitTypes.Unknown)
+            if (rule.SubUnitType != SimpleRule.SUTYPE_NULL)
             {
                 script.Append(AND_SCRIPT);
                 conditionType = rule.ConditionTypes.SubUnitTypeCondition;
@@ -567,7 +567,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                             this.GenerateSingleConditionForSearchType(script, rule, m_UnitOrSubunitVariables, VAR_SUNAME, VAR_PROPS_WIN, rule.ConditionTypes.SubUnitNameCondition);
                         }
                         break;
-                    case RuleConditionSearchType.GrilleApplication:
+                    case RuleConditionSearchType.GrilleApp:
                         {
                             // Both grille search types use the source question's condition type,
                             // since they have none of their own.
@@ -589,11 +589,11 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 script.Append(AND_SCRIPT);
                 switch (rule.Source.Type)
                 {
-                    case SimpleRuleQuestionTypes.QuestionPreset:
-                    case SimpleRuleQuestionTypes.QuestionSelect:
-                    case SimpleRuleQuestionTypes.QuestionText:
-                    case SimpleRuleQuestionTypes.DepthDimension:
-                    case SimpleRuleQuestionTypes.WidthDimension:
+                    case SimpleRuleQuestionTypes.WindowQuestion:
+                    case SimpleRuleQuestionTypes.WrappingQuestion:
+                    case SimpleRuleQuestionTypes.GrilleAppQuestion:
+                    case SimpleRuleQuestionTypes.Complete_Window_Glass_Name:
+                    case SimpleRuleQuestionTypes.WindowSetQuestion:
                         QuestionListVariable qlv = FindOrCreateQuestionList(rule.Source);
                         QuestionVariable<Guid> qv = FindOrCreateQuestion(rule.Source, qlv, false, false);
                         QuestionValueVariable qvv = null;
@@ -622,7 +622,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                             {
                                 // Depth dimensions are passed with an empty product name. All
                                 // other source types pass the question list's backend group name.
-                                Product = StringInQuotes(rule.Source.Type == SimpleRuleQuestionTypes.DepthDimension ? string.Empty : qlv.GroupBackendName);
+                                Product = StringInQuotes(rule.Source.Type == SimpleRuleQuestionTypes.Complete_Window_Glass_Name ? string.Empty : qlv.GroupBackendName);
                                 Question = StringInQuotes(qv.QuestionBackendName);
                                 valueString = "CSRuleVariableValue(oRule, new RuleVariable(\"" + qvv.VariableName + "\", RuleVariableTypes.Question, " + qvv.FullVariableName + ", RuleSections.Condition, " + Product + ", " + Question + "))";
                             }
@@ -666,7 +666,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                                         // The first argument is true only for CustomFunction. It
                                         // is false for CustomScript, and that choice selects which
                                         // form GetLikeNotLikeCondition writes.
-                                        script.Append(this.GetLikeNotLikeCondition(rule.ConditionTypes.SourceQuestionCondition == ConditionTypes.CustomFunction, valueString, rule.RuleConditionSearchString, true));
+                                        script.Append(GetLikeNotLikeCondition(rule.ConditionTypes.SourceQuestionCondition == ConditionTypes.CustomFunction, valueString, rule.RuleConditionSearchString, true));
                                     }
                                     else
                                     {
@@ -679,7 +679,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
                                     if (rule.ConditionTypes.SourceQuestionCondition == ConditionTypes.CustomFunction || rule.ConditionTypes.SourceQuestionCondition == ConditionTypes.CustomScript)
                                     {
-                                        script.Append(this.GetLikeNotLikeCondition(rule.ConditionTypes.SourceQuestionCondition == ConditionTypes.CustomFunction, valueString, rule.RuleConditionSearchString, true));
+                                        script.Append(GetLikeNotLikeCondition(rule.ConditionTypes.SourceQuestionCondition == ConditionTypes.CustomFunction, valueString, rule.RuleConditionSearchString, true));
                                     }
                                     else
                                     {
@@ -710,9 +710,9 @@ namespace WeltaRiaEditor.PKScriptGenerator
                                 script.Append(this.GenerateSingleCondtionVisibilityCheck(qv));
                         }
                         break;
-                    case SimpleRuleQuestionTypes.DepthReference:
-                    case SimpleRuleQuestionTypes.WidthReference:
-                    case SimpleRuleQuestionTypes.HeightReference:
+                    case SimpleRuleQuestionTypes.WindowDimension:
+                    case SimpleRuleQuestionTypes.WindowSetDimension:
+                    case SimpleRuleQuestionTypes.WindowGroupDimension:
                         DimensionVariable dv = this.FindOrCreateDimension(rule.Source, false, false);
                         DimensionValueVariable dvv = null;
                         if (dv != null)
@@ -799,7 +799,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
                                 if (rule.ConditionTypes.SourceQuestionCondition == ConditionTypes.CustomFunction || rule.ConditionTypes.SourceQuestionCondition == ConditionTypes.CustomScript)
                                 {
-                                    script.Append(this.GetLikeNotLikeCondition(rule.ConditionTypes.SourceQuestionCondition == ConditionTypes.CustomFunction, emqvv.FullVariableName, rule.RuleConditionSearchString, true));
+                                    script.Append(GetLikeNotLikeCondition(rule.ConditionTypes.SourceQuestionCondition == ConditionTypes.CustomFunction, emqvv.FullVariableName, rule.RuleConditionSearchString, true));
                                 }
                                 else
                                 {
@@ -866,7 +866,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                             script.Append(" <> 0");
                         }
                         break;
-                    case SimpleRuleQuestionTypes.GrilleApplication:
+                    case SimpleRuleQuestionTypes.GrilleApp:
                         {
                             if (rule.Source.AnswerValue == null || rule.Source.AnswerValue.Length == 0)
                             {

@@ -606,7 +606,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
         {
             sb.AppendLine(GetDescriptionAsMultiLineCommment(ruleDef));
             // Unspecified actions write only the description comment and no action.
-            if (ruleDef.ActionInformation.Action == SRActions.Unspecified)
+            if (ruleDef.ActionInformation.Action == SRActions.None)
             {
                 return;
             }
@@ -638,9 +638,9 @@ namespace WeltaRiaEditor.PKScriptGenerator
             
             switch (ruleDef.ActionInformation.TargetQuestion.Type)
             {
-                case SimpleRuleQuestionTypes.QuestionGroup:
-                case SimpleRuleQuestionTypes.Question:
-                case SimpleRuleQuestionTypes.Answer:
+                case SimpleRuleQuestionTypes.WindowQuestion:
+                case SimpleRuleQuestionTypes.WrappingQuestion:
+                case SimpleRuleQuestionTypes.GrilleAppQuestion:
                     GenerateFilterActionForQA(sb, ruleDef, oStandardPKVersion);
                     break;
                 case SimpleRuleQuestionTypes.GrilleApp:

@@ -476,7 +476,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                             case TemplateTypes.BasePrice:
                                 tempStr2 = VAR_BASEPTYPE;
                                 break;
-                            case TemplateTypes.Config:
+                            case TemplateTypes.ProductConfig:
                                 tempStr2 = VAR_PCONF;
                                 break;
                             case TemplateTypes.Product:
@@ -488,7 +488,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                             case TemplateTypes.Shape:
                                 tempStr2 = VAR_SHAPE;
                                 break;
-                            case TemplateTypes.Type:
+                            case TemplateTypes.ProductType:
                                 tempStr2 = VAR_SUTYPE;
                                 break;
                         }
@@ -500,7 +500,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                         
                         break;
 
-                    case RuleLookupColumnTypes.GAI:
+                    case RuleLookupColumnTypes.GrilleApp:
                         // In a grille display-property override rule aimed at a grille code, the
                         // value comes from the rule's param object, not from a script variable.
                         if (DisplayPropertyOverrideRuleHelper.IsDisplayPropertyOverrideGrilleRule(rd.RuleType) && rd.ActionInformation.TargetQuestion.Type == SimpleRuleQuestionTypes.GrilleAppCode)
@@ -517,7 +517,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                         }
                         break;
 
-                    case RuleLookupColumnTypes.GPI:
+                    case RuleLookupColumnTypes.GrillePattern:
                         if (DisplayPropertyOverrideRuleHelper.IsDisplayPropertyOverrideGrilleRule(rd.RuleType) && rd.ActionInformation.TargetQuestion.Type == SimpleRuleQuestionTypes.GrilleProductBOMCode)
                         {
                             isDisplayPropertyOverrideRule = true;

@@ -288,7 +288,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 switch (sc)
                 {
                     case StandardCalculations.DesignCallWidth:
-                    case StandardCalculations.DesignCallHeight:
+                    case StandardCalculations.CallHeight:
                         m_UnitOrSubunitVariables.Used = true;
                         sb.Append(m_sIndent + "fTmpWidth = " + m_UnitOrSubunitVariables.ContextVariable.FullVariableName);
                         // Under unit grilles, the call dimensions are read from the unit's main

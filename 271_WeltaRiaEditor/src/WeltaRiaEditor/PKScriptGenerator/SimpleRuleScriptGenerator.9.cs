@@ -479,9 +479,9 @@ namespace WeltaRiaEditor.PKScriptGenerator
                         }
                         break;
                     }
-                case QuestionTypes.Text:
+                case QuestionTypes.FreeText:
                     {
-                        sb.Append(m_sIndent).AppendLine(qv.FullVariableName + ".SetCurrentStringValueAndAnsweredBy (" + this.StringInQuotes(ruleDef.ActionInformation.TargetQuestion.AnswerValue) + ", AnsweredBy.Code )");
+                        sb.Append(m_sIndent).AppendLine(qv.FullVariableName + ".SetCurrentStringValueAndAnsweredBy (" + StringInQuotes(ruleDef.ActionInformation.TargetQuestion.AnswerValue) + ", AnsweredBy.Code )");
                         if (ruleDef.RuleType == SimpleRuleTypes.WindowIndividual
                             || ruleDef.RuleType == SimpleRuleTypes.WindowGroupCycle
                             || ruleDef.RuleType == SimpleRuleTypes.WindowSetCycle)
@@ -502,13 +502,13 @@ namespace WeltaRiaEditor.PKScriptGenerator
                         sb.Append(m_sIndent).AppendLine("If Not Me.LibraryObject Is Nothing AndAlso Not Me.LibraryObject.ParadigmPlusAppConfig Is Nothing Then");
                         IncreaseIndent();
                         sb.Append(m_sIndent).AppendLine(qv.FullVariableName + ".SetDefaultAndCurrentAnswer("
-                                                        + this.StringInQuotes(ruleDef.ActionInformation.TargetQuestion.AnswerName)
+                                                        + StringInQuotes(ruleDef.ActionInformation.TargetQuestion.AnswerName)
                                                         + " , CType(Me.LibraryObject.ParadigmPlusAppConfig, WeltaRia.ParadigmPlusAppConfig).ApplyUnansweredInsteadOfDefaultAnswer)");
                         DecreaseIndent();
                         sb.Append(m_sIndent).AppendLine("Else");
                         IncreaseIndent();
                         sb.Append(m_sIndent).AppendLine(qv.FullVariableName + ".SetDefaultAndCurrentAnswer("
-                                                        + this.StringInQuotes(ruleDef.ActionInformation.TargetQuestion.AnswerName)
+                                                        + StringInQuotes(ruleDef.ActionInformation.TargetQuestion.AnswerName)
                                                         + " , False)");
                         DecreaseIndent();
                         sb.Append(m_sIndent).AppendLine("End If");
@@ -550,7 +550,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
             this.m_CustomConditionContainer = this.m_WindowVariables;
             this.m_sCustomConditionParams = "new CustomWindowQuestionSettingConditionParam(SourceWindow)";
             this.m_CustomCalculationContainer = this.m_WindowVariables;
-            RuleDefinitionList rulesWindow = _dataAccess.GetFullRules(SimpleRuleTypes.WindowNFRCSettings);
+            RuleDefinitionList rulesWindow = _dataAccess.GetFullRules(SimpleRuleTypes.NFRC);
             this.PreprocessRules(rulesWindow);
             if(ApplicationVersioning.VersionGreaterThanOrEqualTo(oStandardPKVersion, ApplicationVersioning.CreateVersionFromText("3.5.1018.9")))
             {

@@ -1021,7 +1021,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
             m_sCustomActionParams = "new CustomWindowQuestionFilterActionParam(SourceWindow)";
             m_CustomCalculationContainer = m_WindowVariables;
 
-            RuleDefinitionList rules = _dataAccess.GetFullRules(SimpleRuleTypes.WindowQuestionFilter);
+            RuleDefinitionList rules = _dataAccess.GetFullRules(SimpleRuleTypes.WindowQAFilter);
             PreprocessRules(rules);
             
             //declare PN+ Paramters
