@@ -1,0 +1,2 @@
+// 144's compiler class is internal to the editor; its test calls it directly.
+[assembly: System.Runtime.CompilerServices.InternalsVisibleTo("ZALDETIA.CreateNewPK.Tests")]
