@@ -620,7 +620,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                             // time, keyed by variable name, product and question.
                             if (ApplyRuleVariableOverride)
                             {
-                                // Depth dimensions are passed with an empty product name. All
+                                // Glass questions are passed with an empty product name. All
                                 // other source types pass the question list's backend group name.
                                 Product = StringInQuotes(rule.Source.Type == SimpleRuleQuestionTypes.Complete_Window_Glass_Name ? string.Empty : qlv.GroupBackendName);
                                 Question = StringInQuotes(qv.QuestionBackendName);
