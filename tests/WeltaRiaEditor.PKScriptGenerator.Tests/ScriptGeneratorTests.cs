@@ -1,6 +1,8 @@
 using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Runtime.Remoting.Messaging;
 using System.Runtime.Remoting.Proxies;
 using WeltaRiaEditor.Data;
@@ -66,14 +68,53 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             return Script(generator.GenerateWindowFilterScript(new Version(3, 5, 1020, 0)));
         }
 
-        [Fact]
-        public void AWindowFilterRuleHidesItsAnswerWhereItsConditionHolds()
+        /// <summary>
+        /// The generated filter compiled as the PK library's window question filtering script (144's
+        /// compile, with the framework this run stands on in the configurator's folder).
+        /// </summary>
+        private static WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering CompiledFilter(string script)
         {
-            string script = WindowFilterScript(HideColonialWhereWhite());
+            string configurators = Path.Combine(Path.GetDirectoryName(typeof(ZALDETIA.CreateNewPK.VBNETCompile).Assembly.Location), @"Configurators\PP\PP1");
+            Directory.CreateDirectory(configurators);
+            foreach (Assembly framework in new[] { typeof(object).Assembly, typeof(Uri).Assembly, typeof(Microsoft.VisualBasic.Strings).Assembly, typeof(System.Drawing.Color).Assembly, typeof(System.Data.DataTable).Assembly, typeof(System.Xml.XmlDocument).Assembly, typeof(Enumerable).Assembly })
+                File.Copy(framework.Location, Path.Combine(configurators, Path.GetFileName(framework.Location)), true);
+            string source = "Imports WeltaRia\nImports TormeVex\nImports WeltaRia.PKLibrary\nImports WeltaRia.PKLibrary.SharedLibrary\n"
+                + "Public Class GeneratedScript_WindowQuestionFiltering\n    Inherits NonCS_WindowQuestionFiltering\n" + script + "\nEnd Class\n";
+            string project = "<Project><PropertyGroup><RootNamespace>PKSample</RootNamespace></PropertyGroup><ItemGroup>"
+                + string.Concat(new[] { "System.Drawing", "System.Data", "System.Xml", "System.Core", "WeltaRia.PKLibrary", "WeltaRia", "WeltaRia.Grille", "TormeVex", "WeltaRia.VSABase", "WeltaRia.Data", "ZALDETIA.Controls.RenderControl.Primes" }.Select(r => "<Reference Include=\"" + r + "\" />"))
+                + "</ItemGroup></Project>";
+            string output = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
+            Directory.CreateDirectory(output);
+            string library = new ZALDETIA.CreateNewPK.VBNETCompile(1020, false, true, true).CompileAndSave(source, project, "PKSample", output, null, null, false);
+            return (WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering)Activator.CreateInstance(Assembly.LoadFile(library).GetType("PKSample.GeneratedScript_WindowQuestionFiltering"));
+        }
 
-            Assert.Contains("Public Overrides Sub WindowQuestionFiltering(ByVal SourceWindow As WeltaRia.AWindow)", script);
-            Assert.Contains("tmpCondition = winProps.iPType = ProductTypes.DirectSet AndAlso winProps.QV2_Options_ColorAnswer = \"White\"", script);
-            Assert.Contains("winProps.Q3_Options_Grid.Answers.SetVisible(False, \"Colonial\")", script);
+        /// <summary>A direct set unit whose Options group answers Color and offers Grid's Colonial.</summary>
+        private static WeltaRia.AWindow Unit(string color)
+        {
+            WeltaRia.AWindow unit = new WeltaRia.Window();
+            unit.ProductType = WeltaRia.ProductTypes.DirectSet;
+            unit.Dimensions = new WeltaRia.DimensionList();
+            var options = new WeltaRia.QuestionGroup { BackendName = "Options" };
+            options.Questions.Add(new WeltaRia.Question { BackendName = "Color", CurrentAnswer = new WeltaRia.Answer { BackendName = color } });
+            var grid = new WeltaRia.Question { BackendName = "Grid" };
+            grid.Answers.Add(new WeltaRia.Answer { BackendName = "Colonial" });
+            options.Questions.Add(grid);
+            unit.QuestionGroups.Add(options);
+            return unit;
+        }
+
+        [Fact]
+        public void AWindowFilterRuleIsWrittenIntoAScriptThatHidesItsAnswerWhereItsConditionHolds()
+        {
+            var filter = CompiledFilter(WindowFilterScript(HideColonialWhereWhite()));
+            WeltaRia.AWindow white = Unit("White"), bronze = Unit("Bronze");
+
+            filter.WindowQuestionFiltering(white);
+            filter.WindowQuestionFiltering(bronze);
+
+            Assert.False(white.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+            Assert.True(bronze.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
         }
 
         [Fact]
