@@ -1,0 +1,131 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Runtime.Remoting.Messaging;
+using System.Runtime.Remoting.Proxies;
+using WeltaRiaEditor.Data;
+using Xunit;
+
+namespace WeltaRiaEditor.PKScriptGenerator.Tests
+{
+    public class ScriptGeneratorTests
+    {
+        /// <summary>The editor's data access handing the generator its rules of one type from memory.</summary>
+        private class RulesInMemory : RealProxy
+        {
+            public readonly Dictionary<SimpleRuleTypes, RuleDefinitionList> Rules = new Dictionary<SimpleRuleTypes, RuleDefinitionList>();
+
+            public RulesInMemory() : base(typeof(IEditorDataAccess)) { }
+
+            public override IMessage Invoke(IMessage msg)
+            {
+                var call = (IMethodCallMessage)msg;
+                object[] args = call.Args.ToArray();
+                object result = null;
+                switch (call.MethodName)
+                {
+                    case "get_DBAppVersion": result = "3.5.1020.0"; break;
+                    case "get_StandardPKVersion": result = "3.5.1020.0"; break;
+                    case "UseDynamicNFRCRatings": args[0] = false; result = false; break;
+                    case "GetTemplateSettings": result = new TemplateSettings(); break;
+                    case "GetFullRules":
+                        RuleDefinitionList rules;
+                        result = Rules.TryGetValue((SimpleRuleTypes)args[0], out rules) ? rules : new RuleDefinitionList();
+                        break;
+                    case "GetWindowQuestionOrder": case "GetWrappingQuestionOrder": case "GetGrilleAppQuestionOrder": result = 1; break;
+                }
+                return new ReturnMessage(result, args, args.Length, call.LogicalCallContext, call);
+            }
+        }
+
+        private static string Script(IEnumerable<ScriptComponent> components)
+        {
+            return string.Join(Environment.NewLine, components.Where(c => !c.Delete).Select(c => c.Script));
+        }
+
+        /// <summary>A window filter rule (5): where the unit is a direct set and its Color is White, hide Grid's Colonial.</summary>
+        private static RuleDefinition HideColonialWhereWhite()
+        {
+            var options = Guid.NewGuid();
+            var rule = RuleDefinition.ReturnNewBlankRule(SimpleRuleTypes.WindowQAFilter);
+            rule.RuleID = 5;
+            rule.ActionInformation.RuleActionID = 1;
+            rule.ConditionInformation = new SimpleRule { ConditionTarget = ConditionTargetType.Window, ProductType = ProductTypes.DirectSet, AndedRules = new SimpleRuleList(), OrRules = new SimpleRuleList() };
+            rule.ConditionInformation.Source = new SimpleRuleQuestion { Type = SimpleRuleQuestionTypes.WindowQuestion, GroupID = options, GroupName = "Options", QuestionName = "Color", QuestionID = Guid.NewGuid(), QuestionConditionType = QuestionConditionTypes.MultiChoiceAnswer, AnswerName = "White" };
+            rule.ConditionInformation.ConditionTypes.SourceQuestionCondition = ConditionTypes.Equal;
+            rule.ActionInformation.Action = SRActions.Hide;
+            rule.ActionInformation.TargetQuestion = new SimpleRuleQuestion { Type = SimpleRuleQuestionTypes.WindowQuestion, GroupID = options, GroupName = "Options", QuestionName = "Grid", QuestionID = Guid.NewGuid(), QuestionConditionType = QuestionConditionTypes.MultiChoiceAnswer, AnswerName = "Colonial" };
+            return rule;
+        }
+
+        private static string WindowFilterScript(RuleDefinition rule)
+        {
+            var data = new RulesInMemory();
+            data.Rules[SimpleRuleTypes.WindowQAFilter] = new RuleDefinitionList { rule };
+            var generator = new SimpleRuleScriptGenerator(new GenerateScriptOptions(), (IEditorDataAccess)data.GetTransparentProxy());
+            return Script(generator.GenerateWindowFilterScript(new Version(3, 5, 1020, 0)));
+        }
+
+        /// <summary>
+        /// The generated filter compiled as the PK library's window question filtering script (144's
+        /// compile, with the framework this run stands on in the configurator's folder).
+        /// </summary>
+        private static WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering CompiledFilter(string script)
+        {
+            string configurators = Path.Combine(Path.GetDirectoryName(typeof(ZALDETIA.CreateNewPK.VBNETCompile).Assembly.Location), @"Configurators\PP\PP1");
+            Directory.CreateDirectory(configurators);
+            foreach (Assembly framework in new[] { typeof(object).Assembly, typeof(Uri).Assembly, typeof(Microsoft.VisualBasic.Strings).Assembly, typeof(System.Drawing.Color).Assembly, typeof(System.Data.DataTable).Assembly, typeof(System.Xml.XmlDocument).Assembly, typeof(Enumerable).Assembly })
+                File.Copy(framework.Location, Path.Combine(configurators, Path.GetFileName(framework.Location)), true);
+            string source = "Imports WeltaRia\nImports TormeVex\nImports WeltaRia.PKLibrary\nImports WeltaRia.PKLibrary.SharedLibrary\n"
+                + "Public Class GeneratedScript_WindowQuestionFiltering\n    Inherits NonCS_WindowQuestionFiltering\n" + script + "\nEnd Class\n";
+            string project = "<Project><PropertyGroup><RootNamespace>PKSample</RootNamespace></PropertyGroup><ItemGroup>"
+                + string.Concat(new[] { "System.Drawing", "System.Data", "System.Xml", "System.Core", "WeltaRia.PKLibrary", "WeltaRia", "WeltaRia.Grille", "TormeVex", "WeltaRia.VSABase", "WeltaRia.Data", "ZALDETIA.Controls.RenderControl.Primes" }.Select(r => "<Reference Include=\"" + r + "\" />"))
+                + "</ItemGroup></Project>";
+            string output = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
+            Directory.CreateDirectory(output);
+            string library = new ZALDETIA.CreateNewPK.VBNETCompile(1020, false, true, true).CompileAndSave(source, project, "PKSample", output, null, null, false);
+            return (WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering)Activator.CreateInstance(Assembly.LoadFile(library).GetType("PKSample.GeneratedScript_WindowQuestionFiltering"));
+        }
+
+        /// <summary>A direct set unit whose Options group answers Color and offers Grid's Colonial.</summary>
+        private static WeltaRia.AWindow Unit(string color)
+        {
+            WeltaRia.AWindow unit = new WeltaRia.Window();
+            unit.ProductType = WeltaRia.ProductTypes.DirectSet;
+            unit.Dimensions = new WeltaRia.DimensionList();
+            var options = new WeltaRia.QuestionGroup { BackendName = "Options" };
+            options.Questions.Add(new WeltaRia.Question { BackendName = "Color", CurrentAnswer = new WeltaRia.Answer { BackendName = color } });
+            var grid = new WeltaRia.Question { BackendName = "Grid" };
+            grid.Answers.Add(new WeltaRia.Answer { BackendName = "Colonial" });
+            options.Questions.Add(grid);
+            unit.QuestionGroups.Add(options);
+            return unit;
+        }
+
+        [Fact]
+        public void AWindowFilterRuleIsWrittenIntoAScriptThatHidesItsAnswerWhereItsConditionHolds()
+        {
+            var filter = CompiledFilter(WindowFilterScript(HideColonialWhereWhite()));
+            WeltaRia.AWindow white = Unit("White"), bronze = Unit("Bronze");
+
+            filter.WindowQuestionFiltering(white);
+            filter.WindowQuestionFiltering(bronze);
+
+            Assert.False(white.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+            Assert.True(bronze.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+        }
+
+        [Fact]
+        public void AFilterRuleWithoutATargetQuestionIsRefusedByItsID()
+        {
+            var rule = HideColonialWhereWhite();
+            rule.ActionInformation.TargetQuestion = null;
+
+            var error = Assert.Throws<ApplicationException>(() => WindowFilterScript(rule));
+
+            Assert.Contains("Rule ID = 5", error.Message);
+        }
+    }
+}
