@@ -22,6 +22,8 @@ namespace WeltaRiaEditor
         NumericValue,
         String,
         Number,
+        // 278, 271, 239: members of another version
+        Numeric = Number,
     }
     
     /// <summary>
@@ -72,6 +74,9 @@ namespace WeltaRiaEditor
         PerWindowset,
         PerSash,
         None,
+        // 278, 271, 239: members of another version
+        SumOfItems,
+        SumOfItemsOrMsrp,
     }
     
     public enum PricingLookupQuestionTypes {
@@ -291,6 +296,8 @@ namespace WeltaRiaEditor
         Shower,
         PushOutAwning,
         TiltSingleSlider,
+        // 278, 271, 239: members of another version
+        Undefined = NotSpecified,
     }
     
     /// <summary>
@@ -316,6 +323,11 @@ namespace WeltaRiaEditor
         And,
         IsOptionCollection,
         ValueNotInOptionCollection,
+        // 278, 271, 239: members of another version
+        NonRestConfigurationOption,
+        SingleSelect = MultiChoiceAnswer,
+        Sliding = FreeNumeric,
+        FreeForm = FreeText,
     }
     
     public enum QuestionExtraFieldType {
@@ -357,6 +369,8 @@ namespace WeltaRiaEditor
         Number,
         SingleEntry,
         TrueFalse,
+        // 278, 271, 239: members of another version
+        NonRestConfigurationOption,
     }
     
     public enum QuickCodeTypes {
@@ -577,6 +591,8 @@ namespace WeltaRiaEditor
         Profiles,
         SimpleStandardPart,
         WindowOrDoor,
+        // 278, 271, 239: members of another version
+        Simple,
     }
     
     /// <summary>
@@ -655,6 +671,22 @@ namespace WeltaRiaEditor
         SpecialLimitation,
         // 278, 271, 239: members of another version
         GoToElseIf = Or,
+        SetValue = Set,
+        ConcatenateToEnd = ConcatenateA2B,
+        ConcatenateToBeginning = ConcatenateB2A,
+        SetAnswer = Set,
+        AppendAnswer = QANFRCAppendLookup,
+        NotApplicable = QALock,
+        AnswerValues = QABOMSet,
+        CustomAction = QAExecuteCutomCode,
+        ShowAnswerChoice = QAShow,
+        HideAnswerChoice = QAHide,
+        EnableAnswerChoice = QAUnlock,
+        DisableAnswerChoice = QALock,
+        ShowEnableAnswerChoice = QAShowAndUnlock,
+        ShowDisableAnswerChoice = QAShowAndLock,
+        CallCustomFunction = QAExecuteCutomCode,
+        QCSetQuestionAnswer = QAMakeDefaultQuestion,
     }
     
     /// <summary>
@@ -732,6 +764,11 @@ namespace WeltaRiaEditor
         Wrap,
         // 278, 271, 239: members of another version
         TemplateQuestionValue,
+        RiskScore,
+        Composite,
+        RelatedComposite,
+        RelatedRiskScore,
+        RelatedRiskLevel,
         WindowQuestionValue = WindowQuestion,
         WindowWrappingQuestionValue = WrappingQuestion,
         GrilleAppQuestionValue = GrilleAppQuestion,
@@ -955,9 +992,15 @@ namespace WeltaRiaEditor
         EntryDoorSetColor,
         EntryDoorTempGuard,
         EntryDoorThreshold,
+        BOMSetValue,
+        BOMSetValueIfBlank,
+        BOMSetValueIfBlankOrZero,
+        PriceModifier,
+        QCTargetCondition,
         WindowDrawing = DetailDrawing,
         WindowDrawingParametric = SwitchDrawingParametric,
         WindowDrawingParameters = SetDrawingParameterValue,
+        DetailDrawingDrawingRuleAction = DetailDrawing,
     }
     
     /// <summary>

@@ -25,6 +25,7 @@ namespace WeltaRiaEditor.RuleBuilder.Wrapper { }
 namespace WeltaRiaEditor.RuleEngine { }
 namespace WeltaRiaEditor.TemplatesLogicCore.Technology { }
 namespace WeltaRiaEditor.User { }
+namespace ZALDETIA.CommonUI { }
 namespace ZALDETIA.Language { }
 namespace ZALDETIA.PKTools { }
 namespace ZALDETIA.PKToolsBusinessLogic { }

@@ -5,5 +5,10 @@ namespace WeltaRiaEditor
     {
         public int ID { get; set; }
         public string Name { get; set; }
+
+        public BOMRoutingCode() { }
+
+        // 278's rule targets name the record they pick by its ID and the name shown for it.
+        public BOMRoutingCode(int id, string name) { ID = id; Name = name; }
     }
 }

@@ -9,7 +9,7 @@ using ZALDETIA.CommonUI;
 using WeltaRia;
 using ZALDETIA.Versioning;
 
-using Strings = WeltaRiaEditor.RuleBuilder.UI.Localization.Strings;
+using Strings = WeltaRiaEditor.RuleBuilder.UI.Strings;
 
 namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ActionControls
 {

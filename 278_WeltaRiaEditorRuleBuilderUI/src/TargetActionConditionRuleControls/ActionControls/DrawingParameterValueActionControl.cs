@@ -108,7 +108,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             lLookupItems.Clear();
 
             //Get the new items  
-            Dictionary<string, Int32> dictCustomFunctions =
+            KeyValuePair<string, Int32>[] dictCustomFunctions =
                 _dataAccess.GetCustomFunctions(CustomFunctionTypes.DrawingParameterValue, 0);
 
             //Repopulate the dropdown  
@@ -146,7 +146,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             lLookupItems.Clear();
 
             //Get the new items  
-            Dictionary<string, string> dictLookupTables = _dataAccess.GetRuleLookupTables(RuleLookupUseTypes.DrawingParameterValue);
+            List<KeyValuePair<string, string>> dictLookupTables = _dataAccess.GetRuleLookupTables(RuleLookupUseTypes.DrawingParameterLookupTable);
 
             //Repopulate the dropdown  
             foreach (KeyValuePair<string, string> KVP in dictLookupTables)
@@ -245,23 +245,23 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             // modification option unchecked.
             switch (dAction.Action)
             {
-                case SRActions.SetValue:
+                case SRActions.DrawingParameterSet:
                     optSetValue.Checked = true;
                     break;
 
-                case SRActions.IncreaseValue:
+                case SRActions.DrawingParameterIncrease:
                     optIncreaseValue.Checked = true;
                     break;
 
-                case SRActions.MultiplyValue:
+                case SRActions.DrawingParameterMultiply:
                     optMultiplyValue.Checked = true;
                     break;
 
-                case SRActions.DecreaseValue:
+                case SRActions.DrawingParameterDecrease:
                     optDecreaseValue.Checked = true;
                     break;
 
-                case SRActions.DivideValue:
+                case SRActions.DrawingParameterDivide:
                     optDivideValue.Checked = true;
                     break;
             }
@@ -366,23 +366,23 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
 
             if (optSetValue.Checked)
             {
-                dAction.Action = SRActions.SetValue;
+                dAction.Action = SRActions.DrawingParameterSet;
             }
             else if (optIncreaseValue.Checked)
             {
-                dAction.Action = SRActions.IncreaseValue;
+                dAction.Action = SRActions.DrawingParameterIncrease;
             }
             else if (optMultiplyValue.Checked)
             {
-                dAction.Action = SRActions.MultiplyValue;
+                dAction.Action = SRActions.DrawingParameterMultiply;
             }
             else if (optDecreaseValue.Checked)
             {
-                dAction.Action = SRActions.DecreaseValue;
+                dAction.Action = SRActions.DrawingParameterDecrease;
             }
             else if (optDivideValue.Checked)
             {
-                dAction.Action = SRActions.DivideValue;
+                dAction.Action = SRActions.DrawingParameterDivide;
             }
             else
             {

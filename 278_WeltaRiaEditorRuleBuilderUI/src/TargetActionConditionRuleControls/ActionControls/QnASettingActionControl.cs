@@ -123,11 +123,11 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
 
             if (DisplayPropertyOverrideRuleHelper.IsDisplayPropertyOverrideRule(SourceRuleDef.RuleType))
             {
-                _lTableLookups = _dataAccess.GetRuleLookupTables(RuleLookupUseTypes.DisplayProperty);
+                _lTableLookups = _dataAccess.GetRuleLookupTables(RuleLookupUseTypes.AnswerDisplayPropertyOverrides);
             }
             else
             {
-                _lTableLookups = _dataAccess.GetRuleLookupTables(RuleLookupUseTypes.AnswerValues);
+                _lTableLookups = _dataAccess.GetRuleLookupTables(RuleLookupUseTypes.QuestionAnswerSetting);
             }
 
             cboLookupTable.DataSource = new BindingList<KeyValuePair<string, string>>(_lTableLookups);

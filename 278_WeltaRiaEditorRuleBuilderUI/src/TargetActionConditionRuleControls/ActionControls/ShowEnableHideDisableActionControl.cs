@@ -895,11 +895,11 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
 
             if (radStandardFilterFunctions.Checked == true && oFilteringLookups.Count == 0)
             {
-                oFilteringLookups = _dataAccess.GetRuleLookupTables(RuleLookupUseTypes.Filtering);
+                oFilteringLookups = _dataAccess.GetRuleLookupTables(RuleLookupUseTypes.QuestionFiltering);
             }
             if (radSetDefaultAnswer.Checked == true && oSetDefaultLookups.Count == 0)
             {
-                oSetDefaultLookups = _dataAccess.GetRuleLookupTables(RuleLookupUseTypes.SetDefault);
+                oSetDefaultLookups = _dataAccess.GetRuleLookupTables(RuleLookupUseTypes.QuestionDefaultAnswerSetting);
             }
 
             if (radStandardFilterFunctions.Checked == true && oFilteringLookups.Count > 0)

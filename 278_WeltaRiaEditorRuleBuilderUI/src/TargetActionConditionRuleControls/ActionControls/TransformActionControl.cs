@@ -214,7 +214,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                 cbxChangeType.SelectedValue = TemplateTypes.ProductType;
                 cbxProductType.SelectedValue = SourceRuleDef.ActionInformation.TargetProductType;
             }
-            else if (SourceRuleDef.ActionInformation.TargetShape != WindowTypes.undefined)
+            else if (SourceRuleDef.ActionInformation.TargetShape != WindowTypes.NotSet)
             {
                 cbxChangeType.SelectedValue = TemplateTypes.Shape;
                 cbxShape.SelectedValue = SourceRuleDef.ActionInformation.TargetShape;
@@ -250,7 +250,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             // most one target. LoadRuleDetails relies on this, because it picks the first set
             // target in a fixed order.
             SourceRuleDef.ActionInformation.TargetProductType = ProductTypes.Undefined;
-            SourceRuleDef.ActionInformation.TargetShape = WindowTypes.undefined;
+            SourceRuleDef.ActionInformation.TargetShape = WindowTypes.NotSet;
             SourceRuleDef.ActionInformation.TargetBaseProductType = ProductTypes.Undefined;
             // Sentinel -1 marks "no product configuration"; LoadRuleDetails treats only values of
             // 0 or more as set, so this reset must stay below 0.
@@ -429,11 +429,11 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
         /// </summary>
         private void PopulateCbxChangeType()
         {
-            oAvailableChangeTypes.Add(new KeyValuePair<string, TemplateTypes>(Strings.TemplateTypes_ProductType, TemplateTypes.ProductType));
-            oAvailableChangeTypes.Add(new KeyValuePair<string, TemplateTypes>(Strings.TemplateTypes_Shape, TemplateTypes.Shape));
-            oAvailableChangeTypes.Add(new KeyValuePair<string, TemplateTypes>(Strings.TemplateTypes_Series, TemplateTypes.Series));
-            oAvailableChangeTypes.Add(new KeyValuePair<string, TemplateTypes>(Strings.TemplateTypes_BaseProductType, TemplateTypes.BaseProductType));
-            oAvailableChangeTypes.Add(new KeyValuePair<string, TemplateTypes>(Strings.TemplateTypes_ProductConfiguration, TemplateTypes.ProductConfiguration));
+            oAvailableChangeTypes.Add(new KeyValuePair<string, TemplateTypes>(PKToolsBusinessLogic.Strings.TemplateTypes_ProductType, TemplateTypes.ProductType));
+            oAvailableChangeTypes.Add(new KeyValuePair<string, TemplateTypes>(PKToolsBusinessLogic.Strings.TemplateTypes_Shape, TemplateTypes.Shape));
+            oAvailableChangeTypes.Add(new KeyValuePair<string, TemplateTypes>(PKToolsBusinessLogic.Strings.TemplateTypes_Series, TemplateTypes.Series));
+            oAvailableChangeTypes.Add(new KeyValuePair<string, TemplateTypes>(PKToolsBusinessLogic.Strings.TemplateTypes_BaseProductType, TemplateTypes.BaseProductType));
+            oAvailableChangeTypes.Add(new KeyValuePair<string, TemplateTypes>(PKToolsBusinessLogic.Strings.TemplateTypes_ProductConfiguration, TemplateTypes.ProductConfiguration));
 
             cbxChangeType.DisplayMember = "Key";
             cbxChangeType.ValueMember = "Value";

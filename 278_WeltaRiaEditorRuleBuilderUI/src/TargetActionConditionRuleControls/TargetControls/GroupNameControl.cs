@@ -100,7 +100,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
                 if (this.RuleHasConditions)
                 {
                     // Unknown counts the same as no selection.
-                    if ((this.cboModType.SelectedItem == null) || ((PriceModTypes)(EnumUIWrapper<PriceModTypes>)this.cboModType.SelectedItem == PriceModTypes.Unknown))
+                    if ((this.cboModType.SelectedItem == null) || ((PriceModTypes)(EnumUIWrapper<PriceModTypes>)this.cboModType.SelectedItem == PriceModTypes.NotSet))
                     {
                         ValidationErrors.AddMessage(Strings.PriceModeTypeRequiredForPricingGroups);
                         returnVal = false;

@@ -523,7 +523,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
             // Guid.Empty, which the save code treats as no group.
             if (AllowBlankQuestionGroup)
             {
-                m_oFilteredAvailableQuestionGroups.Add(new NameGUID { Name = WeltaRiaEditor.RuleBuilder.Localization.Strings.NA, ID = Guid.Empty } );
+                m_oFilteredAvailableQuestionGroups.Add(new NameGUID { Name = WeltaRiaEditor.RuleBuilder.UI.Strings.NA, ID = Guid.Empty } );
             }
             foreach (NameGUID QuestionGroup in AvailableQuestionGroups)
             {
@@ -547,7 +547,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
             m_oFilteredAvailableQuestions.Clear();
             if (AllowBlankQuestion)
             {
-                m_oFilteredAvailableQuestions.Add(new NameGUID { Name = WeltaRiaEditor.RuleBuilder.Localization.Strings.NA, ID = Guid.Empty });
+                m_oFilteredAvailableQuestions.Add(new NameGUID { Name = WeltaRiaEditor.RuleBuilder.UI.Strings.NA, ID = Guid.Empty });
             }
             foreach (NameGUID Question in AvailableQuestions)
             {
@@ -569,7 +569,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
             m_oFilteredAvailableAnswers.Clear();
             if (AllowBlankAnswer)
             {
-                m_oFilteredAvailableAnswers.Add(new KeyValuePair<string, string>(WeltaRiaEditor.RuleBuilder.Localization.Strings.NA, ""));
+                m_oFilteredAvailableAnswers.Add(new KeyValuePair<string, string>(WeltaRiaEditor.RuleBuilder.UI.Strings.NA, ""));
             }
             foreach (KeyValuePair<string, string> Answer in AvailableAnswers)
             {
@@ -624,7 +624,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
                     // AvailableTargetTypes.
                     if (cbxTargetType.SelectedValue == null || (!m_bAllowBlankTargetType && ((SimpleRuleQuestionTypes)cbxTargetType.SelectedValue) == SimpleRuleQuestionTypes.None))
                     {
-                        ValidationErrors.AddMessage(WeltaRiaEditor.RuleBuilder.Localization.Strings.RuleValidationTargetTypeNotSelected);
+                        ValidationErrors.AddMessage(WeltaRiaEditor.RuleBuilder.UI.Strings.RuleValidationTargetTypeNotSelected);
                         RetVal = false;
                     }
                 }
@@ -634,19 +634,19 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
                 // to questions and answers below.
                 if (ShowQuestionGroups && cbxQuestionGroups.SelectedValue == null)
                 {
-                    ValidationErrors.AddMessage(WeltaRiaEditor.RuleBuilder.Localization.Strings.RuleValidationQuestionGroupNotSelected);
+                    ValidationErrors.AddMessage(WeltaRiaEditor.RuleBuilder.UI.Strings.RuleValidationQuestionGroupNotSelected);
                     RetVal = false;
                 }
 
                 if (ShowQuestions && cbxQuestions.SelectedValue == null)
                 {
-                    ValidationErrors.AddMessage(WeltaRiaEditor.RuleBuilder.Localization.Strings.RuleValidationTargetQuestionNotSelected);
+                    ValidationErrors.AddMessage(WeltaRiaEditor.RuleBuilder.UI.Strings.RuleValidationTargetQuestionNotSelected);
                     RetVal = false;
                 }
 
                 if (ShowAnswers && cbxAnswers.SelectedValue == null)
                 {
-                    ValidationErrors.AddMessage(WeltaRiaEditor.RuleBuilder.Localization.Strings.RuleValidationTargetAnswerNotSelected);
+                    ValidationErrors.AddMessage(WeltaRiaEditor.RuleBuilder.UI.Strings.RuleValidationTargetAnswerNotSelected);
                     RetVal = false;
                 }
             }
@@ -688,7 +688,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
                 (!ShowTargetType || !AllowBlankTargetType))
             {
                 RetVal = false;
-                LoadErrors.AddMessage(WeltaRiaEditor.RuleBuilder.Localization.Strings.RuleTargetIsNull);
+                LoadErrors.AddMessage(WeltaRiaEditor.RuleBuilder.UI.Strings.RuleTargetIsNull);
             }
 
             return RetVal;
@@ -820,7 +820,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
             else
             {
                 RetVal = false;
-                SaveErrors.AddMessage(WeltaRiaEditor.RuleBuilder.Localization.Strings.RuleTargetIsNull);
+                SaveErrors.AddMessage(WeltaRiaEditor.RuleBuilder.UI.Strings.RuleTargetIsNull);
             }
 
             return RetVal;
@@ -1283,7 +1283,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
             m_oFilteredAvailableProperties.Clear();
             if (AllowBlankProperty)
             {
-                m_oFilteredAvailableProperties.Add(new KeyValuePair<string, string>(WeltaRiaEditor.RuleBuilder.Localization.Strings.NA, ""));
+                m_oFilteredAvailableProperties.Add(new KeyValuePair<string, string>(WeltaRiaEditor.RuleBuilder.UI.Strings.NA, ""));
             }
             foreach (KeyValuePair<string, string> Answer in AvailableProperties)
             {

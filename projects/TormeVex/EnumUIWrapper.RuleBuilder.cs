@@ -1,0 +1,34 @@
+using System;
+using System.Resources;
+
+namespace TormeVex
+{
+    /// <summary>
+    /// An enum value as a list shows it: its text is the resource named after the enum and the
+    /// member ("PriceModTypes_PerUnit", as the editor's Strings name TemplateTypes_ProductType),
+    /// or the member's name where the resources have none. The list hands the value back by a cast.
+    /// </summary>
+    public class EnumUIWrapper<T> where T : struct
+    {
+        private readonly ResourceManager m_oResources;
+
+        public EnumUIWrapper(T value, ResourceManager resources)
+        {
+            Value = value;
+            m_oResources = resources;
+        }
+
+        public T Value { get; private set; }
+
+        public static explicit operator T(EnumUIWrapper<T> wrapper)
+        {
+            return wrapper.Value;
+        }
+
+        public override string ToString()
+        {
+            string text = m_oResources == null ? null : m_oResources.GetString(typeof(T).Name + "_" + Value);
+            return string.IsNullOrEmpty(text) ? Value.ToString() : text;
+        }
+    }
+}
