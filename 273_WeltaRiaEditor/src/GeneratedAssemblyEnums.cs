@@ -45,12 +45,17 @@ namespace WeltaRiaEditor
         Promotion,
         CalculationList,
         None,
+        // 278, 271, 239: members of another version
+        Option,
+        LineItem,
     }
     
     public enum PriceModProperties {
         Value,
         Quantity,
         ItemNumber,
+        // 278, 271, 239: members of another version
+        SnapshotPrice,
     }
     
     /// <summary>
@@ -77,6 +82,7 @@ namespace WeltaRiaEditor
         // 278, 271, 239: members of another version
         SumOfItems,
         SumOfItemsOrMsrp,
+        MiscItem,
     }
     
     public enum PricingLookupQuestionTypes {
@@ -306,6 +312,8 @@ namespace WeltaRiaEditor
     public enum PromotionMultipleDiscountOptions {
         StackAsPercentages,
         SumValues,
+        // 278, 271, 239: members of another version
+        Sum = SumValues,
     }
     
     public enum QuestionConditionTypes {
@@ -687,6 +695,14 @@ namespace WeltaRiaEditor
         ShowDisableAnswerChoice = QAShowAndLock,
         CallCustomFunction = QAExecuteCutomCode,
         QCSetQuestionAnswer = QAMakeDefaultQuestion,
+        SetCatalogListPriceMod = Set,
+        SumCatalogListPriceMods = PlusEquals,
+        MinusCatalogListPriceMods = MinusEquals,
+        MultiplyCatalogListPriceMods = TimesEquals,
+        DivideCatalogListPriceMods = DivideEquals,
+        SumQuantity = PlusQuantity,
+        MultiplyQuantity = TimesQuantity,
+        RunCustomActionFunction = RunCustAction,
     }
     
     /// <summary>
@@ -1057,6 +1073,10 @@ namespace WeltaRiaEditor
         PriceMod,
         SumCatalogList,
         None,
+        // 278, 271, 239: members of another version
+        Wrapping_Height,
+        Wrapping_Width,
+        Undefined = NotSet,
     }
     
     /// <summary>

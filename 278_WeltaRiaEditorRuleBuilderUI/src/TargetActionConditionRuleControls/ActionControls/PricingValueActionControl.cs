@@ -198,19 +198,19 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_FrameWidth, StandardCalculations.FrameWidth));
             standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_GlassHeight, StandardCalculations.GlassHeight));
             standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_GlassWidth, StandardCalculations.GlassWidth));
-            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_GothicLites, StandardCalculations.Gothic_Lites));
+            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_GothicLites, StandardCalculations.GothicLites));
 
-            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_RadiusLites, StandardCalculations.Radius_Lites));
-            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_RectangleLites, StandardCalculations.Rectangle_Lites));
-            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_SpiderLites, StandardCalculations.Spider_Lites));
-            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_SpokeLites, StandardCalculations.Spoke_Lites));
-            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_TotalLites, StandardCalculations.Total_Lites));
-            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_MullThickness, StandardCalculations.Mull_Thickness));
+            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_RadiusLites, StandardCalculations.RadiusLites));
+            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_RectangleLites, StandardCalculations.RectangleLites));
+            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_SpiderLites, StandardCalculations.SpiderLites));
+            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_SpokeLites, StandardCalculations.SpokeLites));
+            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_TotalLites, StandardCalculations.TotalLites));
+            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_MullThickness, StandardCalculations.MullThickness));
             standardVariables.Add(new KeyValuePair<string, StandardCalculations>(Strings.WrappingHeightAllUnits, StandardCalculations.Wrapping_Height));
             standardVariables.Add(new KeyValuePair<string, StandardCalculations>(Strings.WrappingWidthAllUnits, StandardCalculations.Wrapping_Width));
-            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_SubUnitFace, StandardCalculations.Sub_Unit_Face));
-            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_SubUnitHeight, StandardCalculations.Sub_Unit_Height));
-            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_SubUnitWidth, StandardCalculations.Sub_Unit_Width));
+            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_SubUnitFace, StandardCalculations.SubUnitFace));
+            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_SubUnitHeight, StandardCalculations.SubUnitHeight));
+            standardVariables.Add(new KeyValuePair<string, StandardCalculations>(PKToolsBusinessLogic.Strings.StandardCalculations_SubUnitWidth, StandardCalculations.SubUnitWidth));
 
             if (includeSumCatalogListPrice)
             {
@@ -749,7 +749,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             action.DiscountDefaultValue = 0.0;
             action.PromotionDiscountName = null;
             action.PromotionDefaultValue = 0.0;
-            action.MultipleDiscountOption = PromotionMultipleDiscountOptions.Stack;
+            action.MultipleDiscountOption = PromotionMultipleDiscountOptions.StackAsPercentages;
 
             // A custom action keeps the cleared defaults above, with no value and no rounding.
             if (action.Action != SRActions.RunCustomActionFunction)
