@@ -1,0 +1,80 @@
+using System;
+using System.Collections.Generic;
+using System.Reflection;
+using System.Runtime.Remoting.Messaging;
+using System.Runtime.Remoting.Proxies;
+using System.Windows.Forms;
+using WeltaRiaEditor.Data;
+using WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ActionControls;
+using Xunit;
+
+namespace WeltaRiaEditor.RuleBuilder.UI.Tests
+{
+    public class QuestionActionControlTests
+    {
+        /// <summary>The editor's data access with no lookup tables: each list it is asked for is empty.</summary>
+        private class NoLookupsDataAccess : RealProxy
+        {
+            public NoLookupsDataAccess() : base(typeof(IEditorDataAccess)) { }
+
+            public override IMessage Invoke(IMessage msg)
+            {
+                var call = (IMethodCallMessage)msg;
+                Type type = ((MethodInfo)call.MethodBase).ReturnType;
+                object result = type.IsArray ? Array.CreateInstance(type.GetElementType(), 0) : type.IsValueType || type == typeof(void) || type == typeof(string) ? null : Activator.CreateInstance(type);
+                return new ReturnMessage(result, call.Args, call.Args.Length, call.LogicalCallContext, call);
+            }
+        }
+
+        private static ShowEnableHideDisableActionControl VisibilityAction(Form form)
+        {
+            var control = new ShowEnableHideDisableActionControl();
+            control.Initialize((IEditorDataAccess)new NoLookupsDataAccess().GetTransparentProxy());
+            control.AvailableCustomFunctions.Add(new KeyValuePair<string, int>("HideOnSmallUnits", 4));
+            control.AvailableCustomFunctions.Add(new KeyValuePair<string, int>("ShowForDealers", 9));
+            form.Controls.Add(control);
+            form.Show();
+            return control;
+        }
+
+        [Fact]
+        public void AQuestionVisibilityRuleHidingItsQuestionIsSavedAsTheHideActionTheDescriptionsRead()
+        {
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.WindowQuestionVisibility, ActionInformation = new ActionInformation { Action = SRActions.QAHide } };
+            using (var form = new Form())
+            {
+                var control = VisibilityAction(form);
+                control.UpdateFilteringOptionsForTarget(true, false);
+                var loadErrors = new RuleDetailLoadErrorManager();
+
+                Assert.True(control.LoadRuleDetails(rule, ref loadErrors));
+                Assert.True(((CheckBox)control.Controls.Find("chkHide", true)[0]).Checked);
+                rule.ActionInformation.Action = SRActions.None;
+                var saveErrors = new RuleDetailSaveErrorManager();
+                Assert.True(control.SaveDetailsToRule(rule, ref saveErrors));
+                Assert.Equal(SRActions.QAHide, rule.ActionInformation.Action);
+            }
+        }
+
+        [Fact]
+        public void AQuestionVisibilityRuleRunningACustomFunctionShowsItAndSavesTheOneChosen()
+        {
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.WindowQuestionVisibility, ActionInformation = new ActionInformation { Action = SRActions.QAExecuteCutomCode, CustomActionFunctionID = 4 } };
+            using (var form = new Form())
+            {
+                var control = VisibilityAction(form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+
+                Assert.True(control.LoadRuleDetails(rule, ref loadErrors));
+                var functions = (ComboBox)control.Controls.Find("cbxCustomFunction", true)[0];
+                Assert.Equal(4, functions.SelectedValue);
+                functions.SelectedValue = 9;
+                var saveErrors = new RuleDetailSaveErrorManager();
+                Assert.True(control.SaveDetailsToRule(rule, ref saveErrors));
+                Assert.Equal(SRActions.QAExecuteCutomCode, rule.ActionInformation.Action);
+                Assert.Equal(9, rule.ActionInformation.CustomActionFunctionID);
+                Assert.Equal("ShowForDealers", rule.ActionInformation.CustomAction.Name);
+            }
+        }
+    }
+}
