@@ -20,9 +20,17 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
             public override IMessage Invoke(IMessage msg)
             {
                 var call = (IMethodCallMessage)msg;
-                Type type = ((MethodInfo)call.MethodBase).ReturnType;
-                object result = type.IsArray ? Array.CreateInstance(type.GetElementType(), 0) : type.IsValueType || type == typeof(void) || type == typeof(string) ? null : Activator.CreateInstance(type);
-                return new ReturnMessage(result, call.Args, call.Args.Length, call.LogicalCallContext, call);
+                var method = (MethodInfo)call.MethodBase;
+                var args = (object[])call.Args.Clone();
+                foreach (var parameter in method.GetParameters())
+                    if (parameter.IsOut) args[parameter.Position] = Empty(parameter.ParameterType.GetElementType());
+                return new ReturnMessage(Empty(method.ReturnType), args, args.Length, call.LogicalCallContext, call);
+            }
+
+            private static object Empty(Type type)
+            {
+                if (type == typeof(void) || type == typeof(string)) return null;
+                return type.IsArray ? Array.CreateInstance(type.GetElementType(), 0) : Activator.CreateInstance(type);
             }
         }
 
@@ -74,6 +82,32 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 Assert.Equal(SRActions.QAExecuteCutomCode, rule.ActionInformation.Action);
                 Assert.Equal(9, rule.ActionInformation.CustomActionFunctionID);
                 Assert.Equal("ShowForDealers", rule.ActionInformation.CustomAction.Name);
+            }
+        }
+    
+        [Fact]
+        public void AnNFRCRuleAppendingToItsFieldLoadsAndSavesAsTheAppendActionTheDescriptionsRead()
+        {
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.NFRC, ActionInformation = new ActionInformation { Action = SRActions.QANFRCAppendLookup, TargetQuestion = new SimpleRuleQuestion { AnswerValue = "-A" } } };
+            using (var form = new Form())
+            {
+                var control = new NFRCActionControl();
+                control.Initialize((IEditorDataAccess)new NoLookupsDataAccess().GetTransparentProxy());
+                form.Controls.Add(control);
+                form.Show();
+                control.OnNFRCFieldChange(TormeVex.NFRCFields.FT_Assembly, new NFRCConfigurationValue[0]);
+                var loadErrors = new RuleDetailLoadErrorManager();
+
+                Assert.True(control.LoadRuleDetails(rule, ref loadErrors));
+                Assert.True(((RadioButton)control.Controls.Find("rbAppend", true)[0]).Checked);
+                var value = (TextBox)control.Controls.Find("txtAnswerValue", true)[0];
+                Assert.Equal("-A", value.Text);
+                value.Text = "-B";
+                var saveErrors = new RuleDetailSaveErrorManager();
+                Assert.True(control.SaveDetailsToRule(rule, ref saveErrors));
+                Assert.Equal(SRActions.QANFRCAppendLookup, rule.ActionInformation.Action);
+                Assert.Equal("-B", rule.ActionInformation.TargetQuestion.AnswerValue);
+                Assert.Equal(0, rule.ActionInformation.RuleLookupTableID);
             }
         }
     }
