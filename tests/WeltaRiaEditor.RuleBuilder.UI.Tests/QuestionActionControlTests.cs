@@ -110,5 +110,30 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 Assert.Equal(0, rule.ActionInformation.RuleLookupTableID);
             }
         }
+    
+        [Fact]
+        public void ABOMValueRuleAppendingItsStandardValueLoadsAndSavesAsTheConcatenationTheBOMRulesUse()
+        {
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.WindowPartValue, ActionInformation = new BOMRuleAction { Action = SRActions.ConcatenateA2B, StandardValue = "-X" } };
+            using (var form = new Form())
+            {
+                var control = new BOMValueActionControl();
+                control.Initialize((IEditorDataAccess)new NoLookupsDataAccess().GetTransparentProxy());
+                form.Controls.Add(control);
+                form.Show();
+                var loadErrors = new RuleDetailLoadErrorManager();
+
+                Assert.True(control.LoadRuleDetails(rule, ref loadErrors));
+                var modification = (ComboBox)control.Controls.Find("cbValueModificationType", true)[0];
+                var value = (ComboBox)control.Controls.Find("cbxStandardValue", true)[0];
+                Assert.Equal(ValueModificationTypes.ConcatenateA2B, modification.SelectedItem.ToString());
+                Assert.Equal("-X", value.Text);
+                value.Text = "-Y";
+                var saveErrors = new RuleDetailSaveErrorManager();
+                Assert.True(control.SaveDetailsToRule(rule, ref saveErrors));
+                Assert.Equal(SRActions.ConcatenateA2B, rule.ActionInformation.Action);
+                Assert.Equal("-Y", ((BOMRuleAction)rule.ActionInformation).StandardValue);
+            }
+        }
     }
 }
