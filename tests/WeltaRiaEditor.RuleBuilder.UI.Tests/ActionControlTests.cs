@@ -10,7 +10,7 @@ using Xunit;
 
 namespace WeltaRiaEditor.RuleBuilder.UI.Tests
 {
-    public class QuestionActionControlTests
+    public class ActionControlTests
     {
         /// <summary>The editor's data access with no lookup tables: each list it is asked for is empty.</summary>
         private class NoLookupsDataAccess : RealProxy
@@ -133,6 +133,32 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 Assert.True(control.SaveDetailsToRule(rule, ref saveErrors));
                 Assert.Equal(SRActions.ConcatenateA2B, rule.ActionInformation.Action);
                 Assert.Equal("-Y", ((BOMRuleAction)rule.ActionInformation).StandardValue);
+            }
+        }
+    
+        [Fact]
+        public void ADrawingParameterRuleIncreasingItsNumericValueLoadsAndSavesAsTheIncreaseTheDescriptionsRead()
+        {
+            var action = new SetParameterValueDrawingRuleAction { Action = SRActions.DrawingParameterIncrease, FloatValue = 2.5f };
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.SetDrawingParameterValue, ActionInformation = action };
+            using (var form = new Form())
+            {
+                var control = new DrawingParameterValueActionControl();
+                control.Initialize((IEditorDataAccess)new NoLookupsDataAccess().GetTransparentProxy());
+                control.SourceParameter = new DrawingParametricParameter { ValueType = ParametricParameterValueTypes.Number };
+                form.Controls.Add(control);
+                form.Show();
+                var loadErrors = new RuleDetailLoadErrorManager();
+
+                Assert.True(control.LoadRuleDetails(rule, ref loadErrors));
+                Assert.True(((RadioButton)control.Controls.Find("optIncreaseValue", true)[0]).Checked);
+                var value = (TextBox)control.Controls.Find("tbxStandardValue", true)[0];
+                Assert.Equal("2.5", value.Text);
+                value.Text = "4";
+                var saveErrors = new RuleDetailSaveErrorManager();
+                Assert.True(control.SaveDetailsToRule(rule, ref saveErrors));
+                Assert.Equal(SRActions.DrawingParameterIncrease, action.Action);
+                Assert.Equal(4f, action.FloatValue);
             }
         }
     }
