@@ -161,5 +161,29 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 Assert.Equal(4f, action.FloatValue);
             }
         }
+    
+        [Fact]
+        public void AnAnswerPropertyOverrideRuleShowsItsValueAndSavesTheOneTypedAsTheSetActionItsDescriptionReads()
+        {
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.WindowAnswersDisplayPropertyOverride, ActionInformation = new ActionInformation { Action = SRActions.QABOMSet, TargetPropertyName = "Color", TargetPropertyValue = "Red", TargetQuestion = new SimpleRuleQuestion { AnswerName = "Frame" } } };
+            using (var form = new Form())
+            {
+                var control = new QnASettingActionControl();
+                control.Initialize((IEditorDataAccess)new NoLookupsDataAccess().GetTransparentProxy());
+                form.Controls.Add(control);
+                form.Show();
+                var loadErrors = new RuleDetailLoadErrorManager();
+
+                Assert.True(control.LoadRuleDetails(rule, ref loadErrors));
+                Assert.True(((RadioButton)control.Controls.Find("radStandardAnswerSetting", true)[0]).Checked);
+                var value = (TextBox)control.Controls.Find("tbxAnswerValue", true)[0];
+                Assert.Equal("Red", value.Text);
+                value.Text = "Blue";
+                var saveErrors = new RuleDetailSaveErrorManager();
+                Assert.True(control.SaveDetailsToRule(rule, ref saveErrors));
+                Assert.Equal(SRActions.QABOMSet, rule.ActionInformation.Action);
+                Assert.Equal("Blue", rule.ActionInformation.TargetPropertyValue);
+            }
+        }
     }
 }
