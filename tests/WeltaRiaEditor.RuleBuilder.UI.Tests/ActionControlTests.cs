@@ -13,7 +13,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
     public class ActionControlTests
     {
         /// <summary>The editor's data access with no lookup tables: each list it is asked for is empty.</summary>
-        private class NoLookupsDataAccess : RealProxy
+        internal class NoLookupsDataAccess : RealProxy
         {
             public NoLookupsDataAccess() : base(typeof(IEditorDataAccess)) { }
 

@@ -93,5 +93,33 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 Assert.Equal(WindowTypes.NotSet, rule.ActionInformation.TargetShape);
             }
         }
+    
+        [Fact]
+        public void AnNFRCRuleShowsItsTargetFieldAndSavesTheOneChosenTellingTheActionOfIt()
+        {
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.NFRC, ActionInformation = new ActionInformation { TargetQuestion = new SimpleRuleQuestion { GenericIntID = (int)TormeVex.NFRCFields.GapFill2 } } };
+            using (var form = new Form())
+            {
+                var control = new NFRCTargetControl();
+                control.Initialize((WeltaRiaEditor.Data.IEditorDataAccess)new ActionControlTests.NoLookupsDataAccess().GetTransparentProxy());
+                foreach (var field in new[] { TormeVex.NFRCFields.GapFill1, TormeVex.NFRCFields.GapFill2, TormeVex.NFRCFields.FT_Assembly })
+                    control.NFRCFields.Add(new KeyValuePair<int, string>((int)field, field.ToString()));
+                var told = new List<TormeVex.NFRCFields>();
+                control.SelectedNFRCFieldChanged += (field, values) => told.Add(field);
+                form.Controls.Add(control);
+                form.Show();
+                var loadErrors = new RuleDetailLoadErrorManager();
+
+                Assert.True(control.LoadRuleDetails(rule, ref loadErrors));
+                var fields = (ComboBox)control.Controls.Find("cboNFRCField", true)[0];
+                Assert.Equal((int)TormeVex.NFRCFields.GapFill2, fields.SelectedValue);
+                fields.SelectedValue = (int)TormeVex.NFRCFields.FT_Assembly;
+                Assert.Equal(TormeVex.NFRCFields.FT_Assembly, told.Last());
+                var saveErrors = new RuleDetailSaveErrorManager();
+                Assert.True(control.SaveDetailsToRule(rule, ref saveErrors));
+                Assert.Equal((int)TormeVex.NFRCFields.FT_Assembly, rule.ActionInformation.TargetQuestion.GenericIntID);
+                Assert.Equal(QuestionConditionTypes.NonRestConfigurationOption, rule.ActionInformation.TargetQuestion.QuestionConditionType);
+            }
+        }
     }
 }
