@@ -185,5 +185,31 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 Assert.Equal("Blue", rule.ActionInformation.TargetPropertyValue);
             }
         }
+    
+        [Fact]
+        public void APricingRuleIncreasingItsQuantityByAStandardValueLoadsAndSavesAsTheQuantityIncrease()
+        {
+            var action = new PricingRuleAction { Action = SRActions.PlusQuantity, Adder = 2, ValuePriceModID = -1, ValuePricingLookupID = -1, ValuePricingVariableID = -1, ValueStandardPricingVariable = StandardCalculations.NotSet };
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.Pricing, ActionInformation = action };
+            using (var form = new Form())
+            {
+                var control = new PricingValueActionControl();
+                control.Initialize(0, (IEditorDataAccess)new NoLookupsDataAccess().GetTransparentProxy());
+                form.Controls.Add(control);
+                form.Show();
+                var loadErrors = new RuleDetailLoadErrorManager();
+
+                Assert.True(control.LoadRuleDetails(rule, ref loadErrors));
+                Assert.Equal(ValueModificationTypes.PlusQuantity, ((ComboBox)control.Controls.Find("cbModificationType", true)[0]).SelectedItem.ToString());
+                var value = (TextBox)control.Controls.Find("tbxStandardValue", true)[0];
+                Assert.Equal("2", value.Text);
+                value.Text = "3";
+                var saveErrors = new RuleDetailSaveErrorManager();
+                Assert.True(control.SaveDetailsToRule(rule, ref saveErrors));
+                Assert.Equal(SRActions.PlusQuantity, action.Action);
+                Assert.Equal(PriceModProperties.Quantity, action.TargetPriceModProperty);
+                Assert.Equal(3, action.Adder);
+            }
+        }
     }
 }
