@@ -24,6 +24,7 @@ namespace WeltaRiaEditor
         Number,
         // 278, 271, 239: members of another version
         Float = NumericValue,
+        Numeric = Number,
     }
     
     /// <summary>
@@ -45,12 +46,17 @@ namespace WeltaRiaEditor
         Promotion,
         CalculationList,
         None,
+        // 278, 271, 239: members of another version
+        Option,
+        LineItem,
     }
     
     public enum PriceModProperties {
         Value,
         Quantity,
         ItemNumber,
+        // 278, 271, 239: members of another version
+        SnapshotPrice,
     }
     
     /// <summary>
@@ -77,6 +83,9 @@ namespace WeltaRiaEditor
         // 278, 271, 239: members of another version
         Common,
         StandardMull,
+        SumOfItems,
+        SumOfItemsOrMsrp,
+        MiscItem,
         Glass = PerGlass,
         IntermediateRail = PerIntermediateRail,
         IntermediateStile = PerIntermediateStile,
@@ -310,6 +319,7 @@ namespace WeltaRiaEditor
         TiltSingleSlider,
         // 278, 271, 239: members of another version
         None = NotSpecified,
+        Undefined = NotSpecified,
     }
     
     /// <summary>
@@ -320,6 +330,7 @@ namespace WeltaRiaEditor
         SumValues,
         // 278, 271, 239: members of another version
         TakeFirstActivated,
+        Sum = SumValues,
     }
     
     public enum QuestionConditionTypes {
@@ -338,6 +349,7 @@ namespace WeltaRiaEditor
         IsOptionCollection,
         ValueNotInOptionCollection,
         // 278, 271, 239: members of another version
+        NonRestConfigurationOption,
         Answer = MultiChoiceAnswer,
         AnswerName = MultiChoiceAnswer,
         Combo = MultiChoiceAnswer,
@@ -352,6 +364,9 @@ namespace WeltaRiaEditor
         StringValue = FreeText,
         Text = FreeText,
         Value = FreeNumeric,
+        SingleSelect = MultiChoiceAnswer,
+        Sliding = FreeNumeric,
+        FreeForm = FreeText,
     }
     
     public enum QuestionExtraFieldType {
@@ -396,6 +411,7 @@ namespace WeltaRiaEditor
         // 278, 271, 239: members of another version
         Cell,
         Code,
+        NonRestConfigurationOption,
     }
     
     public enum QuickCodeTypes {
@@ -646,6 +662,7 @@ namespace WeltaRiaEditor
         WindowOrDoor,
         // 278, 271, 239: members of another version
         LimitationDimensionLookup,
+        Simple,
     }
     
     /// <summary>
@@ -749,6 +766,30 @@ namespace WeltaRiaEditor
         SubtractFromValue = MinusEquals,
         SuffixValue = QABOMAppend,
         Unlock = QAUnlock,
+        SetValue = Set,
+        ConcatenateToEnd = ConcatenateA2B,
+        ConcatenateToBeginning = ConcatenateB2A,
+        SetAnswer = Set,
+        AppendAnswer = QANFRCAppendLookup,
+        NotApplicable = QALock,
+        AnswerValues = QABOMSet,
+        CustomAction = QAExecuteCutomCode,
+        ShowAnswerChoice = QAShow,
+        HideAnswerChoice = QAHide,
+        EnableAnswerChoice = QAUnlock,
+        DisableAnswerChoice = QALock,
+        ShowEnableAnswerChoice = QAShowAndUnlock,
+        ShowDisableAnswerChoice = QAShowAndLock,
+        CallCustomFunction = QAExecuteCutomCode,
+        QCSetQuestionAnswer = QAMakeDefaultQuestion,
+        SetCatalogListPriceMod = Set,
+        SumCatalogListPriceMods = PlusEquals,
+        MinusCatalogListPriceMods = MinusEquals,
+        MultiplyCatalogListPriceMods = TimesEquals,
+        DivideCatalogListPriceMods = DivideEquals,
+        SumQuantity = PlusQuantity,
+        MultiplyQuantity = TimesQuantity,
+        RunCustomActionFunction = RunCustAction,
     }
     
     /// <summary>
@@ -858,6 +899,11 @@ namespace WeltaRiaEditor
         WindowSet,
         WindowSetQuestion,
         WrappingDimension,
+        RiskScore,
+        Composite,
+        RelatedComposite,
+        RelatedRiskScore,
+        RelatedRiskLevel,
         WindowQuestionValue = WindowQuestion,
         WindowWrappingQuestionValue = WrappingQuestion,
         GrilleAppQuestionValue = GrilleAppQuestion,
@@ -1098,12 +1144,18 @@ namespace WeltaRiaEditor
         WindowIndividual,
         WindowSetCycle,
         WrappingActivation,
+        BOMSetValue,
+        BOMSetValueIfBlank,
+        BOMSetValueIfBlankOrZero,
+        PriceModifier,
+        QCTargetCondition,
         WindowDrawing = DetailDrawing,
         WindowDrawingParametric = SwitchDrawingParametric,
         WindowDrawingParameters = SetDrawingParameterValue,
         GlassImageLocation = EntryDoorGlassImageLocation,
         WindowQuestionSetting = WindowQASetting,
         Wrap = WrappingQAFilter,
+        DetailDrawingDrawingRuleAction = DetailDrawing,
     }
     
     /// <summary>
@@ -1171,6 +1223,8 @@ namespace WeltaRiaEditor
         UnitWidth,
         WindowHeight,
         WindowWidth,
+        Wrapping_Height,
+        Wrapping_Width,
         DesignCallWidth = CallWidth,
         NumberOfGothicLites = GothicLites,
         NumberOfLites = TotalLites,
@@ -1178,6 +1232,7 @@ namespace WeltaRiaEditor
         NumberOfRectangleLites = RectangleLites,
         NumberOfSpiderLites = SpiderLites,
         NumberOfSpokeLites = SpokeLites,
+        Undefined = NotSet,
     }
     
     /// <summary>

@@ -4,7 +4,7 @@ namespace ZALDETIA.Versioning
 {
 	public static partial class ApplicationVersioning
 	{
-		/// <summary>True when version is below other (271's script generator and 278's drawing action check the standard PK version).</summary>
+		/// <summary>True when version is below other (271's script generator and 278's detail drawing action, which offers 3D drawings only from the standard PK version that brought them).</summary>
 		public static bool VersionLessThan(this Version version, Version other)
 		{
 			return version < other;
