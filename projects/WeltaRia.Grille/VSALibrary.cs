@@ -16,10 +16,26 @@ namespace WeltaRia
             return method.Invoke(this, Parameters);
         }
 
-        /// <summary>Runs a function of a class of this library's assembly, made with no arguments.</summary>
+        /// <summary>
+        /// Runs a function of class ClassName of PK library LibraryID as the data access's class factory
+        /// loads it, handed this library and its settings; with no data access, of a class of this
+        /// library's assembly, made with no arguments.
+        /// </summary>
         public override object RunPKLibraryClassFunction(int LibraryID, string ClassName, string FunctionName, params object[] Parameters)
         {
-            Type type = GetType().Assembly.GetType(ClassName) ?? GetType().Assembly.GetType(GetType().Namespace + "." + ClassName);
+            AVSAObject instance = DataAccess == null ? null : DataAccess.GetPKLibrary(LibraryID, ClassName) as AVSAObject;
+            if (instance != null)
+            {
+                instance.LibraryObject = this;
+                instance.DataAccess = DataAccess;
+                instance.DebugMode = DebugMode;
+                instance.RemoteMode = RemoteMode;
+                instance.clientInfo = clientInfo;
+                instance.UserObject = UserObject;
+                instance.ParadigmPlusAppConfig = ParadigmPlusAppConfig;
+                instance.PropertyBag = PropertyBag;
+            }
+            Type type = instance != null ? instance.GetType() : GetType().Assembly.GetType(ClassName) ?? GetType().Assembly.GetType(GetType().Namespace + "." + ClassName);
             if (type == null)
             {
                 throw new TypeLoadException(ClassName);
@@ -29,7 +45,7 @@ namespace WeltaRia
             {
                 throw new MissingMethodException(ClassName, FunctionName);
             }
-            return method.Invoke(method.IsStatic ? null : Activator.CreateInstance(type), Parameters);
+            return method.Invoke(method.IsStatic ? null : instance ?? Activator.CreateInstance(type), Parameters);
         }
     }
 }

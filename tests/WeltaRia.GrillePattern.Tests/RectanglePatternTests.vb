@@ -30,6 +30,10 @@ Public Class RectanglePatternTests
         Public ReadOnly Property UserMeasurementType As TormeVex.ManufacturerMeasurementTypes = TormeVex.ManufacturerMeasurementTypes.Imperial Implements WeltaRia.Data.IDataAccess.UserMeasurementType
         Public ReadOnly Property ConfiguratorImagesRelativePath As String = "" Implements WeltaRia.Data.IDataAccess.ConfiguratorImagesRelativePath
 
+        Public Function GetPKLibrary(ByVal ID As Integer, ByVal ClassName As String) As Object Implements WeltaRia.Data.IDataAccess.GetPKLibrary
+            Return Nothing
+        End Function
+
         Public Function GetMullWindowGroupClass(ByVal ID As Integer) As Object Implements WeltaRia.Data.IDataAccess.GetMullWindowGroupClass
             Return Nothing
         End Function

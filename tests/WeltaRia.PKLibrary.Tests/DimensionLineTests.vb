@@ -134,6 +134,10 @@ Public Class DimensionLineTests
             Return Nothing
         End Function
 
+        Public Function GetPKLibrary(ByVal ID As Integer, ByVal ClassName As String) As Object Implements WeltaRia.Data.IDataAccess.GetPKLibrary
+            Return Nothing
+        End Function
+
         Public Function GetMullWindowGroupClass(ByVal WrapID As Integer) As Object Implements WeltaRia.Data.IDataAccess.GetMullWindowGroupClass
             Return Nothing
         End Function

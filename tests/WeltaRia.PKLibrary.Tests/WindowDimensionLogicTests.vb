@@ -78,4 +78,16 @@ Public Class WindowDimensionLogicTests
         Assert.Equal({25.0F, 25.0F}, aParams(4))
     End Sub
 
+    <Fact>
+    Public Sub ALibraryClassCallsAnotherLibrarysClassByItsIDThroughTheClassFactory()
+        Using database As New LocalDatabase()
+            Dim unit = HungUnit()
+            Dim library = DirectCast(unit, AWindow).LibraryObject
+            library.DataAccess = database.Open()
+
+            ' The shared functions (PK 200) ask PK 215's dimension logic for the unit's next larger box width.
+            Assert.Equal(30.0F, CSng(library.RunPKLibraryClassFunction(200, "CSSharedFunctions", "CustomValue", "GetNextLargestBSWidth", Nothing, unit)))
+        End Using
+    End Sub
+
 End Class

@@ -45,6 +45,10 @@ Public Class WindowGroupTests
     Private Class TestDataAccess
         Implements WeltaRia.Data.IDataAccess
 
+        Public Function GetPKLibrary(ByVal ID As Integer, ByVal ClassName As String) As Object Implements WeltaRia.Data.IDataAccess.GetPKLibrary
+            Return Nothing
+        End Function
+
         Public Function GetMullWindowGroupClass(ByVal ID As Integer) As Object Implements WeltaRia.Data.IDataAccess.GetMullWindowGroupClass
             Return New TestWrapping
         End Function
