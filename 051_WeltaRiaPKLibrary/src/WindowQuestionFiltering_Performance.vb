@@ -183,7 +183,7 @@ Public Class WindowQuestionFiltering_Performance
         ' Criteria is the series ID followed by the enum names of ProductType and
         ' BaseProductType, with no separators. Series 7 with names Xa and Yb gives "7XaYb".
         criteria = CStr(sourceWindow.SeriesID) & CType(sourceWindow.ProductType, ProductTypes).ToString & _
-                   CType(sourceWindow.BaseProductType, BaseProductTypes).ToString
+                   CType(sourceWindow.BaseProductType, ProductTypes).ToString
         ' TFS 285545
         If sourceWindow.ProductConfiguration = ProductConfigurations.AddOnMult_Modular Or _
            sourceWindow.ProductConfiguration = ProductConfigurations.AddOnMult_Modular_TandA Then
