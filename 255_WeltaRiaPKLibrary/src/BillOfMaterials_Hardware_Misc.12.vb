@@ -1064,7 +1064,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                             ' 120) / 12 = 16. It uses the unit's overall Width and Height, not
                             ' the glass size.
                             Multiplier = ((dbWidth * 2) + (dbHeight * 2)) / 12
-                            Multiplier = CommonLibrary.SharedLibrary.MathHelpers.Round(Multiplier, 1, GeneralMath.RoundDirection.RoundUp)
+                            Multiplier = SharedLibrary.MathHelpers.Round(Multiplier, 1, GeneralMath.RoundDirection.RoundUp)
                             instList.Add(New MultilevelBomInstruction("Component Part Name", "Backer Rod 5/8"" Closed 775"))
                             CreatePartByLookup(bomAccessoryPack, "Foam", "B5318", "5162460", "Backer Rod 5/8"" Closed 775", Multiplier, "", "Backer Rod 5/8"" Closed 775", strProductSequenceCodeFrame, instList)
                         End If

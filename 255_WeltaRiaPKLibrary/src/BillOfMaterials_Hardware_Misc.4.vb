@@ -65,7 +65,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
 
       strPartID = strPartClass
       ' Only the first row returned is used.
-      dtFromItemMasters = BOM_GetSpecialOrderHardware(Me.LibraryObject, strFamilyID, strPartDescription)
+      dtFromItemMasters = CSSharedFunctions.BOM_GetSpecialOrderHardware(Me.LibraryObject, strFamilyID, strPartDescription)
       If dtFromItemMasters.Rows.Count > 0 Then
         isSpecialOrderHardware = True
         Dim strTempVendorPartNumber As String = "N/A"

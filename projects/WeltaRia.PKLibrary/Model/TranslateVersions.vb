@@ -31,3 +31,10 @@ End Enum
 Public Enum PSS_BasicSashFrameType
     Casing
 End Enum
+
+''' <summary>The library's constants: the translation versions of the hardware filters' translated questions.</summary>
+Public NotInheritable Class Constants
+    Public Enum TranslatedQuestionnames
+        ComponentFlags
+    End Enum
+End Class
