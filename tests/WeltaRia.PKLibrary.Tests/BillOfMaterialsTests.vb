@@ -1,3 +1,5 @@
+Imports System.Collections
+Imports System.Data
 Imports TormeVex
 Imports WeltaRia
 Imports WeltaRia.PKLibrary
@@ -36,6 +38,36 @@ Public Class BillOfMaterialsTests
         Assert.Equal(36.25, CDbl(part.Instructions("Cut Length").Value), 3)
         Assert.Equal("45", part.Instructions("Cut Angle 1").Value)
         Assert.Equal("45", part.Instructions("Cut Angle 2").Value)
+    End Sub
+
+    <Fact>
+    Public Sub ASpecialOrderHardwarePartTakesItsVendorsPartNumberLeadTimeAndPrice()
+        Using database As New LocalDatabase()
+            Dim library As New VSALibrary With {.DataAccess = database.Open(), .PropertyBag = New Hashtable}
+            ' The vendor's row, as the shared functions keep it in the library's query cache.
+            Dim rows As New DataTable
+            For Each column In {"Vendor", "VendorPartNumber", "VendorPartDescription", "Price", "VendorLeadTime"}
+                rows.Columns.Add(column)
+            Next
+            rows.Rows.Add("Acme", "L-7", "Lever set", "12.5", "2.3")
+            library.PropertyBag(" SELECT Vendor, VendorPartNumber, VendorPartDescription, Price, VendorLeadTime FROM Milenix_SP_Purchasing_SpecialOrderHardware" &
+                                " WHERE FamilyID LIKE 'BHDDR' AND PartLookup LIKE 'Lever' AND IFNULL(ObsoleteDate, DATE('now', '+1 days')) > DATE('now')") = rows
+            Dim assembly As New MultilevelBom("Hardware", 1)
+
+            ' As the bills of materials run it, by library ID (PK 1025).
+            library.RunPKLibraryClassFunction(1025, "BillOfMaterials_Hardware_Misc", "CreatePartByLookup", New Object() {assembly, "Lock", "BHDDR", "", "Lever", 2.0F, "Bronze", "", "", Nothing, Nothing})
+
+            Dim part As MultilevelBomPart = assembly.Parts(0)
+            Assert.Equal("Lock-Acme", part.ID)
+            Assert.True(part.SpecialOrder)
+            Assert.Equal("L-7", part.Instructions.Item("Vendor Part Number").Value)
+            ' A lead time rounds up to whole days.
+            Assert.Equal("3", part.Instructions.Item("Purchased Leadtime").Value.ToString())
+            Assert.Equal("12.50", part.Instructions.Item("Price").Value)
+            Assert.Equal("Lever, L-7", part.Instructions.Item("PurchaseDescription").Value)
+            Assert.Equal("Bronze", part.Instructions.Item("EDI Color").Value)
+            Assert.Equal("2", part.Instructions.Item("Quantity").Value)
+        End Using
     End Sub
 
 End Class
