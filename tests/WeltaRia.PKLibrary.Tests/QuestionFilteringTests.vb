@@ -73,4 +73,48 @@ Public Class QuestionFilteringTests
         Assert.Equal(9.0F, asRail.Dimensions.Item("Rail Face").Value, 3)
     End Sub
 
+    <Fact>
+    Public Sub TheHardwareFilterShowsARollerCatchOnABothWaysHingedUnit()
+        Dim filter = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1005", "WindowQuestionFiltering_Hardware_Accessories", 0), WeltaRia.PKLibrary.WindowQuestionFiltering_Hardware_Accessories)
+        Using database As New LocalDatabase()
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            ' The unit as the data access hands it out: its library, attribute tables and query cache.
+            asUnit.DataAccess = database.Open()
+            Dim tree As New System.Data.DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Casement", 0)
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            asUnit.PropertyBag = New System.Collections.Hashtable
+            Dim windowset As New Windowset With {.Name = "Casement", .DisplayName = "Casement"}
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            asUnit.SeriesName = "Classic Series"
+            Dim hardware As New QuestionGroup With {.BackendName = "Hardware-Accessories"}
+            Dim rollerCatch As New Question With {.BackendName = "Roller Catch", .QuestionType = QuestionTypes.Standard_Question, .Visible = False}
+            rollerCatch.Answers.Add(New Answer With {.BackendName = "Yes", .Visible = True})
+            hardware.Questions.Add(rollerCatch)
+            asUnit.QuestionGroups.Add(hardware)
+            Dim unitGroup As New QuestionGroup With {.BackendName = "Unit"}
+            Dim hinging As New Question With {.BackendName = "Hinging", .QuestionType = QuestionTypes.Standard_Question}
+            hinging.Answers.Add(New Answer With {.BackendName = "B", .Visible = True})
+            hinging.CurrentAnswer = hinging.Answers(0)
+            unitGroup.Questions.Add(hinging)
+            asUnit.QuestionGroups.Add(unitGroup)
+
+            filter.Filter(unit)
+
+            Assert.True(rollerCatch.Visible)
+
+            ' Glass alone takes no hardware: the whole group is hidden.
+            Dim unitType As New Question With {.BackendName = "Unit Type", .QuestionType = QuestionTypes.Standard_Question}
+            unitType.Answers.Add(New Answer With {.BackendName = "Glass Only", .Visible = True})
+            unitType.CurrentAnswer = unitType.Answers(0)
+            unitGroup.Questions.Add(unitType)
+            filter.Filter(unit)
+            Assert.False(rollerCatch.Visible)
+        End Using
+    End Sub
+
 End Class
