@@ -64,4 +64,29 @@ Public Class PricingTests
         Assert.True(args(3))
     End Sub
 
+    <Fact>
+    Public Sub ANiteLatchIsPricedFromItsSliderKindsAttributePrice()
+        Using database As New LocalDatabase(
+                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+                "INSERT INTO AttrPricing VALUES (427, 'SS', '-', '-', 38.25, NULL)",
+                "INSERT INTO AttrPricing VALUES (427, 'Non-SS', '-', '-', 52, NULL)")
+            Dim pricing As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1017", "Pricing_MM_2021", 0)
+            DirectCast(pricing, AVSAObject).DataAccess = database.Open()
+            Dim unit As New Window
+            Dim windowset As New Windowset With {.Name = "Single Slider"}
+            windowset.Windows.Add(unit)
+            DirectCast(unit, AWindow).ParentWindowset = windowset
+            Answer(unit, "Hardware-Accessories", "Nite Latch/Fall Protection", "Yes")
+
+            Dim found As Boolean
+            Assert.Equal(38.25F, pricing.CustomValue("ReturnNiteLatchPrice", New VSACommon, unit, found))
+            Assert.True(found)
+
+            ' Any other unit takes the price of the other kind.
+            windowset.Name = "Double Hung"
+            Assert.Equal(52.0F, pricing.CustomValue("ReturnNiteLatchPrice", New VSACommon, unit, found))
+        End Using
+    End Sub
+
 End Class
