@@ -117,4 +117,39 @@ Public Class QuestionFilteringTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ThePerformanceFilterHidesAnOtherShapesRatingsButShowsItsDescription()
+        Dim filter = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1001", "WindowQuestionFiltering_Performance", 0), WeltaRia.PKLibrary.WindowQuestionFiltering_Performance)
+        Using database As New LocalDatabase()
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            asUnit.DataAccess = database.Open()
+            Dim tree As New System.Data.DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Other", 0)
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            asUnit.PropertyBag = New System.Collections.Hashtable
+            Dim windowset As New Windowset With {.Name = "Other", .DisplayName = "Other"}
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            asUnit.SeriesName = "Classic Series"
+            asUnit.Dimensions = New DimensionList
+            Dim performance As New QuestionGroup With {.BackendName = "Performance"}
+            Dim rating As New Question With {.BackendName = "Performance", .QuestionType = QuestionTypes.Standard_Question, .Visible = True}
+            rating.Answers.Add(New Answer With {.BackendName = "Standard", .Visible = True})
+            rating.CurrentAnswer = rating.Answers(0)
+            Dim description As New Question With {.BackendName = "Other Performance Description", .QuestionType = QuestionTypes.TextBox, .Visible = False}
+            performance.Questions.Add(rating)
+            performance.Questions.Add(description)
+            performance.Questions.Add(New Question With {.BackendName = "Rating and Certification Info", .QuestionType = QuestionTypes.TextBox, .CurrentStringValue = ""})
+            asUnit.QuestionGroups.Add(performance)
+
+            filter.QuestionFilters_Performance(unit)
+
+            Assert.False(rating.Visible)
+            Assert.True(description.Visible)
+        End Using
+    End Sub
+
 End Class
