@@ -6,7 +6,7 @@ namespace TormeVex
     /// One change a global change (or a preference) makes to a question: the answer it puts in, on the
     /// lines whose answer is one of MatchValues (or that have none, with MatchUnanswered).
     /// </summary>
-    public class GlobalChange
+    public partial class GlobalChange
     {
         public string Name { get; set; }
         public List<string> MatchValues { get; set; }

@@ -1,7 +1,7 @@
 namespace TormeVex
 {
     /// <summary>What a global change did to each line.</summary>
-    public class GlobalChangesResultInfoList
+    public partial class GlobalChangesResultInfoList
     {
         public void LoadSerialization(string serialization)
         {

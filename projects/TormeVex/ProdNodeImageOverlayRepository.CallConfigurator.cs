@@ -1,7 +1,7 @@
 namespace TormeVex
 {
     /// <summary>The images laid over product tree nodes, loaded once for the application and handed to each configurator.</summary>
-    public class ProdNodeImageOverlayRepository
+    public partial class ProdNodeImageOverlayRepository
     {
         public static ProdNodeImageOverlayRepository Instance { get; } = new ProdNodeImageOverlayRepository();
 

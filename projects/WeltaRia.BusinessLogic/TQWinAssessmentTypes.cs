@@ -6,5 +6,17 @@ namespace WeltaRia.BusinessLogic
     public enum TQWinAssessmentTypes
     {
         None,
+        NONE = None,
+        NotAnAssessment,
+        ExistingAssessment,
+        OnlyConfiguration,
+        CurrentAssessmentVersion,
+        VCR,
+        WINDOW_ON_SALESORDER,
+        Configuration,
+        UpdatingParadigmBrand,
+        Unknown,
+        AssessmentNomenclatureType,
+        PG,
     }
 }

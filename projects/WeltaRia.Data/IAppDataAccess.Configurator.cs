@@ -34,5 +34,6 @@ namespace WeltaRia.Data
         Guid GetWindowStandardGroupID(Guid StandardID);
         object GetStandardGroup(Guid GroupID);
         int GetStandardWSID(Guid StandardID);
+        List<TransformationMapping> GetTransformationMappings(List<int> SourceWSIDs);
     }
 }

@@ -9,7 +9,7 @@ namespace WeltaRia
     /// user and client it runs for, and the property bag the objects share; and the answering of
     /// their questions and dimensions, which records who answered.
     /// </summary>
-    public abstract class AVSAObject
+    public abstract partial class AVSAObject
     {
         public WeltaRia.Data.IDataAccess DataAccess { get; set; }
         public AVSALibrary LibraryObject { get; set; }

@@ -67,5 +67,32 @@ namespace WeltaRia
                 window.StartY = StartY + row * (rowHeight + horizontalGap);
             }
         }
+        /// <summary>The set's tip-to-tip measurements.</summary>
+        public virtual DimensionList TipToTipDimensions { get; set; } = new DimensionList();
+
+        /// <summary>Whether any tip-to-tip measurement is offered.</summary>
+        public virtual bool TipToTipVisible
+        {
+            get { return TipToTipType != TipToTipTypes.None; }
+        }
+
+        /// <summary>The hash code of the set's standard text in a standard group.</summary>
+        public int CalculateWindowSetStandardHashCode(Guid GroupID = default(Guid), bool Ungrouped = false)
+        {
+            return StableHashCode(GroupID + GetStandardSerialization());
+        }
+
+        /// <summary>The set reads back its standard text (GetStandardSerialization's); the load's messages are returned.</summary>
+        public virtual string LoadStandardSerialization(string sXML, bool CheckPKUpdate, TormeVex.Preferences.clsPreferencesList Preferences)
+        {
+            return string.Empty;
+        }
+
+        /// <summary>After the set's layout changed, each window's grille pattern is laid out again.</summary>
+        public virtual void ApplyLayoutChangesWrap()
+        {
+            foreach (AWindow window in Windows)
+                window.Grillepattern?.ApplyLayout();
+        }
     }
 }

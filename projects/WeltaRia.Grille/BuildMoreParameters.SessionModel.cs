@@ -15,7 +15,7 @@ namespace WeltaRia.BusinessLogic
     /// What more lines may be built from an edited line: the questions the PK library lets differ
     /// between the lines (it fills them in through its GetBuildMoreInfo).
     /// </summary>
-    public class BuildMoreParameters
+    public partial class BuildMoreParameters
     {
         public BuildMoreParameters(AWindowGroup windowGroup)
         {

@@ -53,7 +53,7 @@ namespace WeltaRia
         private SubUnitList m_SubUnits { get { return SubUnits; } }
         private AStainedGlass oStainedGlass;
 
-        public AnsweredBy GrilleAppAnsweredBy { get; set; } = AnsweredBy.None;
+        public override AnsweredBy GrilleAppAnsweredBy { get; set; } = AnsweredBy.None;
         public bool Custom { get; set; }
         public bool IsStandard { get; set; }
         public bool CustomMulling { get; set; }

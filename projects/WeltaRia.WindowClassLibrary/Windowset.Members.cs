@@ -87,10 +87,10 @@ namespace WeltaRia
         public bool HideCommonFrameMull { get; set; }
         public bool AutoCalculateWindowStartY { get { return bAutoCalculateWindowStartY; } set { bAutoCalculateWindowStartY = value; } }
         public override string VisualIndicator { get; set; }
-        public DimensionList TipToTipDimensions { get; set; } = new DimensionList();
+        public override DimensionList TipToTipDimensions { get; set; } = new DimensionList();
 
         /// <summary>Whether any tip-to-tip measurement is offered.</summary>
-        public bool TipToTipVisible { get { return eTipToTipType != TipToTipTypes.None; } }
+        public override bool TipToTipVisible { get { return eTipToTipType != TipToTipTypes.None; } }
 
         private bool bTipToTipMasonryVisible { get { return TipToTipMasonryVisible; } set { TipToTipMasonryVisible = value; } }
         private bool bTipToTipBrickMouldVisible { get { return TipToTipBrickMouldVisible; } set { TipToTipBrickMouldVisible = value; } }

@@ -5,7 +5,7 @@ using TormeVex.Quotation;
 namespace WeltaRia
 {
     /// <summary>A line item master whose description the configurator writes in another language.</summary>
-    public class CallConfiguratorTranslateLineItemDescriptionParams
+    public partial class CallConfiguratorTranslateLineItemDescriptionParams
     {
         public clsLineItemMaster LineItemMaster { get; set; }
         public Guid ClientID { get; set; }

@@ -1,6 +1,6 @@
 namespace WeltaRia
 {
-    public class CustomDimension
+    public partial class CustomDimension
     {
     }
 }

@@ -4,7 +4,7 @@ using TormeVex.Quotation;
 namespace WeltaRia
 {
     /// <summary>Global changes applied to a line item master, and their results.</summary>
-    public class GlobalChangesParameters
+    public partial class GlobalChangesParameters
     {
         public clsLineItemMaster LIM { get; set; }
         public bool IsProductChange { get; set; }

@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>What the configurator loads the data outside the PK cache with: the user's performance profile.</summary>
-    public class InitializationForNonPKCacheDataParms
+    public partial class InitializationForNonPKCacheDataParms
     {
         public string PerformanceProfile { get; private set; }
 

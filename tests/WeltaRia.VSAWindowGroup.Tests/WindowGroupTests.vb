@@ -148,6 +148,40 @@ Public Class WindowGroupTests
         Public Function GetGrillePatternClass(ByVal GPI As Integer, ByVal monikeranddll As String) As Object Implements WeltaRia.Data.IDataAccess.GetGrillePatternClass
             Return Nothing
         End Function
+
+        Public ReadOnly Property ConfiguratorImagesPath As String = "" Implements WeltaRia.Data.IDataAccess.ConfiguratorImagesPath
+        Public Property ReportsCulture As System.Globalization.CultureInfo Implements WeltaRia.Data.IDataAccess.ReportsCulture
+
+        Public Function GetLibrary() As Object Implements WeltaRia.Data.IDataAccess.GetLibrary
+            Return Nothing
+        End Function
+
+        Public Function GetTokenNodeID(ByVal tokenNodeName As String) As Integer Implements WeltaRia.Data.IDataAccess.GetTokenNodeID
+            Return 0
+        End Function
+
+        Public Function GetWindowGroupStandardObject() As Object Implements WeltaRia.Data.IDataAccess.GetWindowGroupStandardObject
+            Return Nothing
+        End Function
+
+        Public Function GetWindowSet(ByVal WSID As Integer) As Object Implements WeltaRia.Data.IDataAccess.GetWindowSet
+            Return Nothing
+        End Function
+
+        Public Function GetWindowSet(ByVal WSID As Integer, ByVal checkProductFilters As Boolean) As Object Implements WeltaRia.Data.IDataAccess.GetWindowSet
+            Return Nothing
+        End Function
+
+        Public Function GetWindowSetHMull(ByVal WSID As Integer) As Object Implements WeltaRia.Data.IDataAccess.GetWindowSetHMull
+            Return Nothing
+        End Function
+
+        Public Function GetWindowSetVMull(ByVal WSID As Integer) As Object Implements WeltaRia.Data.IDataAccess.GetWindowSetVMull
+            Return Nothing
+        End Function
+
+        Public Sub Dispose() Implements System.IDisposable.Dispose
+        End Sub
     End Class
 
     ''' <summary>Reaches the mulling hook that the program calls on the group.</summary>

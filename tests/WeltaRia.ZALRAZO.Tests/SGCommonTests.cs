@@ -49,6 +49,16 @@ namespace WeltaRia.ZALRAZO.Tests
             public string GetStandardPKMessageTranslation(int messageId, string defaultValue) { return defaultValue; }
             public string WorkingPath { get { return ""; } }
             public DrawingOffsetList GetDrawingOffsets(int SeriesID, ProductTypes PType, WindowTypes Shape, ProductTypes BasePType, ProductConfigurations PConf) { return new DrawingOffsetList(); }
+            public string ConfiguratorImagesPath { get { return ""; } }
+            public System.Globalization.CultureInfo ReportsCulture { get; set; }
+            public object GetLibrary() { return null; }
+            public int GetTokenNodeID(string tokenNodeName) { return 0; }
+            public object GetWindowGroupStandardObject() { return null; }
+            public object GetWindowSet(int WSID) { return null; }
+            public object GetWindowSet(int WSID, bool checkProductFilters) { return null; }
+            public object GetWindowSetHMull(int WSID) { return null; }
+            public object GetWindowSetVMull(int WSID) { return null; }
+            public void Dispose() { }
             public double GetSGDimension(ref string type)
             {
                 if (type != "TotalThickness")

@@ -4,7 +4,7 @@ using System.Collections.Generic;
 namespace TormeVex.StockUnits
 {
     /// <summary>The hash codes of a stock unit.</summary>
-    public class StockUnitHashCodeList : List<StockUnitHashCode>
+    public partial class StockUnitHashCodeList : List<StockUnitHashCode>
     {
         /// <summary>The hash code made by that method; null when there is none.</summary>
         public StockUnitHashCode FindByHashingMethod(StockUnitHashMethods method)

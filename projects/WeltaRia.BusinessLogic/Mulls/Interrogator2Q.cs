@@ -14,7 +14,7 @@ namespace WeltaRia.CommonQAManagement
     }
 
     /// <summary>Makes the common questions of a window group's selected mulls.</summary>
-    public class Interrogator2Q : IInterrogator2Q
+    public partial class Interrogator2Q : IInterrogator2Q
     {
         public Interrogator2Q(AWindowGroup WindowGroup)
         {

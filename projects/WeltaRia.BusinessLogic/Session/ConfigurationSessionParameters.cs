@@ -17,7 +17,7 @@ namespace WeltaRia.BusinessLogic
     /// the line being edited, the configurator's settings and versions, and what the session
     /// hands back (the finished lines and how it ended).
     /// </summary>
-    public class ConfigurationSessionParameters
+    public partial class ConfigurationSessionParameters
     {
         public ConfigurationSessionParameters(clsLineItemMaster baseLIM, clsLineItemMaster editLIM,
             ConfiguratorAppObject configAppObject, clsQuotation quote, bool allowMultiSelect, bool screensRequired,

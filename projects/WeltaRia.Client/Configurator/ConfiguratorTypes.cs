@@ -20,7 +20,7 @@ namespace WeltaRia
     }
 
     /// <summary>A new line made from name/value pairs (NewLineItemMasterFromNameValuePairs).</summary>
-    public class ConfiguratorLineItemMasterFromNameValuesParams
+    public partial class ConfiguratorLineItemMasterFromNameValuesParams
     {
     }
 }

@@ -18,7 +18,7 @@ namespace ZALDETIA.DEC
 
     /// <summary>What 172 reads and sets on an editing dialog (the classic DEC form or the graphic one), which is
     /// also a Form.</summary>
-    public interface IDecInterface
+    public partial interface IDecInterface
     {
         bool PartsButtonVisible { set; }
         bool AcceptNewVisible { set; }

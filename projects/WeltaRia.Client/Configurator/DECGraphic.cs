@@ -1,12 +1,12 @@
 namespace WeltaRia.DECGraphic
 {
     /// <summary>A graphic configuration dialog whose state 172 reads back (UpdateState).</summary>
-    public interface IConfigurationDEC
+    public partial interface IConfigurationDEC
     {
     }
 
     /// <summary>What 172 hands the combined product selection and DEC dialogs.</summary>
-    public class CombinedProductSelectionAndDECConfiguration
+    public partial class CombinedProductSelectionAndDECConfiguration
     {
     }
 }

@@ -10,7 +10,7 @@ namespace WeltaRia
     }
 
     /// <summary>The log an import of units writes to.</summary>
-    public class FENMEROUnitImportLog
+    public partial class FENMEROUnitImportLog
     {
     }
 

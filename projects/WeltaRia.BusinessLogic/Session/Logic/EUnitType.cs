@@ -7,5 +7,6 @@ namespace WeltaRia.BusinessLogic
         LeftHanded,
         WindowCall,
         WindowSet,
+        eUT_HRU,
     }
 }

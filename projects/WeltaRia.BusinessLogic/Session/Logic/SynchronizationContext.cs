@@ -4,6 +4,7 @@ namespace WeltaRia.BusinessLogic
     public enum SynchronizationContext
     {
         ChangeSelection,
-        SyncCloned
+        SyncCloned,
+        Transformation,
     }
 }

@@ -13,7 +13,7 @@ namespace WeltaRia.BusinessLogic
     /// carries the group's text, and each of its mulled groups becomes one line item. A line's
     /// saved group is read back the other way.
     /// </summary>
-    public class Convertor
+    public partial class Convertor
     {
         public Convertor(bool noClientStockUnits, ConfiguratorAppObject configuratorAppObject, bool useUXConfigurator)
         {

@@ -1,0 +1,13 @@
+namespace TormeVex
+{
+    /// <summary>What became of one global change on a line: the change, its value, the result and its message.</summary>
+    public class GlobalChangesResultInfo
+    {
+        public string Name { get; set; }
+        public string ReplacementValue { get; set; }
+        public GlobalChangeResult Result { get; set; }
+        public string Message { get; set; }
+        public string ReplacementAnswerValue { get; set; }
+        public bool TreatAsPreference { get; set; }
+    }
+}

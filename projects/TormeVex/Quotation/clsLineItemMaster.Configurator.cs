@@ -1,0 +1,56 @@
+using System.Linq;
+using System.Text;
+using TormeVex.StockUnits;
+
+namespace TormeVex.Quotation
+{
+    public partial class clsLineItemMaster
+    {
+        /// <summary>The greatest number of the master's line items (0 with none).</summary>
+        public int GreatestMinorNumber
+        {
+            get { return GetAllLineItems().Select(item => item.Number).DefaultIfEmpty(0).Max(); }
+        }
+
+        /// <summary>The special order status of the master's first line item that has one.</summary>
+        public SpecialOrderStatus GetSpecialStatus()
+        {
+            clsLineItem special = GetAllLineItems().FirstOrDefault(item => item.specialOrderStatus != SpecialOrderStatus.None);
+            return special != null ? special.specialOrderStatus : SpecialOrderStatus.None;
+        }
+
+        /// <summary>
+        /// The master takes the stock unit it matches and its line items the stock units that
+        /// go with it, in order (none clears them).
+        /// </summary>
+        public void ApplyClientSKU(StockUnitDescription ClientStockUnit, StockUnitDescriptionList LineItemStockUnits)
+        {
+            ClientSKU = ClientStockUnit;
+            ClientSKUID = ClientStockUnit != null ? ClientStockUnit.SKUID : 0;
+            var items = GetAllLineItems();
+            for (int i = 0; i < items.Count; i++)
+            {
+                StockUnitDescription stockUnit = LineItemStockUnits != null && i < LineItemStockUnits.Count ? LineItemStockUnits[i] : null;
+                items[i].ClientSKU = stockUnit;
+                items[i].ClientSKUID = stockUnit != null ? stockUnit.SKUID : 0;
+            }
+        }
+
+        /// <summary>The master's and its line items' numbers and IDs, one a line, for the verbose log.</summary>
+        public string BuildLineItemNumberAndIDsDebugString()
+        {
+            var text = new StringBuilder();
+            text.AppendLine("Master " + Number + ": " + LineItemMasterID);
+            foreach (clsLineItem item in GetAllLineItems())
+                text.AppendLine("  Item " + item.Number + ": " + item.LineItemID);
+            return text.ToString();
+        }
+
+        /// <summary>A master made in code gets an (empty) unit configuration, as a loaded one has.</summary>
+        public void EnsureUnitConfigurationFixed()
+        {
+            if (UnitConfiguration == null)
+                UnitConfiguration = string.Empty;
+        }
+    }
+}
