@@ -15,7 +15,7 @@ namespace WeltaRia
     }
 
     /// <summary>A series of window sets, as global series changes read it (GetTargetWSID).</summary>
-    public class Series
+    public partial class Series
     {
     }
 

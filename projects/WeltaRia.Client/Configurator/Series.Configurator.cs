@@ -1,0 +1,9 @@
+namespace WeltaRia
+{
+    public partial class Series
+    {
+        /// <summary>The series' name and brand (-1: every brand).</summary>
+        public string Name { get; set; }
+        public int BrandID { get; set; }
+    }
+}
