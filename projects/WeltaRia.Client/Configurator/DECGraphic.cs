@@ -1,7 +1,7 @@
 namespace WeltaRia.DECGraphic
 {
     /// <summary>A graphic configuration dialog whose state 172 reads back (UpdateState).</summary>
-    public interface IConfigurationDEC
+    public partial interface IConfigurationDEC
     {
     }
 

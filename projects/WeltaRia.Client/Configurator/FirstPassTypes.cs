@@ -10,12 +10,12 @@ namespace WeltaRia
     }
 
     /// <summary>The log an import of units writes to.</summary>
-    public class FENMEROUnitImportLog
+    public partial class FENMEROUnitImportLog
     {
     }
 
     /// <summary>A series of window sets, as global series changes read it (GetTargetWSID).</summary>
-    public class Series
+    public partial class Series
     {
     }
 
