@@ -589,6 +589,7 @@ namespace TormeVex
         ConfigureExisting,
         SeldaVex,
         WinDoor = WindowAndDoor,
+        Window = WindowAndDoor,
     }
 
     public enum ContactShippingRequiredField

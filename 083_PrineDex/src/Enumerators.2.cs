@@ -13,7 +13,9 @@ namespace PrineDex
         DeferredScreen = 0x1,
         FieldInstall = 0x2,
         WasReleasedDuringDelayedInstallationRelease = 0x4,
-        AddScreensWhenDelayedReleaseScheduled = 0x8
+        AddScreensWhenDelayedReleaseScheduled = 0x8,
+        DRDoorsCompleted = 0x10,
+        DRFinishedGoodsCompleted = 0x20,
     }
 
     /// <summary>

@@ -2,5 +2,6 @@ namespace TormeVex
 {
     public enum LocalSynchronizationTableType
     {
+        Configurators,
     }
 }

@@ -69,6 +69,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "UseClientPreferences": UseClientPreferences = bValue; break;
                 case "AllowUsageAsVendorSystem": AllowUsageAsVendorSystem = bValue; break;
                 case "ProgrammingPointClass": ProgrammingPointClass = sValue; break;
+                case "GenerateLeadTimesLocally": GenerateLeadTimesLocally = bValue; break;
                 default: ProcessContactsSetting(Name, sValue, bValue); break;
             }
         }

@@ -255,6 +255,9 @@ namespace ZALDETIA.ApplicationConfiguration
                         }
                     }
                     return;
+                case "CustomQuoteHeader":
+                    baseQuoteHeaderConfiguration = new BaseQuoteHeaderConfiguration(node.OuterXml);
+                    return;
                 case "CustomXML":
                     CustomXML = (XmlElement)node;
                     return;
