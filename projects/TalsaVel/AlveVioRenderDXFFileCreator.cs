@@ -1,0 +1,76 @@
+// Stand-in for 178's DXF file creator (178_TalsaVel/src/AlveVioRenderDXFFileCreator.cs stays out of
+// the build: the DXF writer it and AlveVioRenderDXF build on, RenderDXF.DrawPrimesDXF and the
+// DrawDXF.Autocad namespace, and its LayerTag are in no part). It has the one member the
+// programming points call and writes the drawing's lines, arcs and texts, each on its layer, as a
+// plain DXF entities section; the layer filter and the border are not applied.
+using System.Collections;
+using System.Globalization;
+using System.IO;
+using System.Windows.Forms;
+using ZALDETIA.Controls.RenderControl.Primes;
+
+namespace TalsaVel
+{
+    public static class AlveVioRenderDXFFileCreator
+    {
+        public static void CreateDXFFile(PrimeContainerList primeContainers, ArrayList visibilityLayers, bool useBorder)
+        {
+            string fileName;
+            Stream fileStream;
+            if (AlveVioExportCADHelper.OpenSaveFileDialog(out fileName, out fileStream, true, CADExportFileType.DXF) == DialogResult.OK)
+            {
+                using (StreamWriter writer = new StreamWriter(fileStream))
+                {
+                    Pair(writer, 0, "SECTION");
+                    Pair(writer, 2, "ENTITIES");
+                    foreach (PrimeContainer container in primeContainers)
+                    {
+                        WritePrimes(writer, container.oPrimes, "0");
+                        foreach (LayerContainer layer in container.oLayers)
+                            WritePrimes(writer, layer.oPrimes, layer.sLayerName);
+                    }
+                    Pair(writer, 0, "ENDSEC");
+                    Pair(writer, 0, "EOF");
+                }
+            }
+        }
+
+        private static void WritePrimes(TextWriter writer, ArrayList primes, string layer)
+        {
+            foreach (object prime in primes)
+            {
+                DrawLine line = prime as DrawLine;
+                DrawArc arc = prime as DrawArc;
+                DrawText text = prime as DrawText;
+                if (line != null)
+                {
+                    Pair(writer, 0, "LINE"); Pair(writer, 8, layer);
+                    Pair(writer, 10, line.X1); Pair(writer, 20, line.Y1); Pair(writer, 11, line.X2); Pair(writer, 21, line.Y2);
+                }
+                else if (arc != null)
+                {
+                    Pair(writer, 0, "ARC"); Pair(writer, 8, layer);
+                    Pair(writer, 10, arc.CenterX); Pair(writer, 20, arc.CenterY); Pair(writer, 40, arc.Radius);
+                    Pair(writer, 50, arc.StartAngleRaw); Pair(writer, 51, arc.EndAngleRaw);
+                }
+                else if (text != null)
+                {
+                    Pair(writer, 0, "TEXT"); Pair(writer, 8, layer);
+                    Pair(writer, 10, text.X); Pair(writer, 20, text.Y); Pair(writer, 40, text.Height);
+                    Pair(writer, 1, text.Text ?? string.Empty); Pair(writer, 50, text.Rotation);
+                }
+            }
+        }
+
+        private static void Pair(TextWriter writer, int code, string value)
+        {
+            writer.WriteLine(code.ToString(CultureInfo.InvariantCulture));
+            writer.WriteLine(value);
+        }
+
+        private static void Pair(TextWriter writer, int code, float value)
+        {
+            Pair(writer, code, value.ToString(CultureInfo.InvariantCulture));
+        }
+    }
+}

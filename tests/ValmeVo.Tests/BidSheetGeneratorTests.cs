@@ -1,0 +1,60 @@
+using System;
+using System.Data.Common;
+using System.Data.SQLite;
+using System.IO;
+using TormeVex.Brands;
+using Xunit;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.LocalDataAccess;
+using ZALDETIA.User;
+
+namespace ValmeVo.Tests
+{
+    /// <summary>The bid sheet's client: a user with one client gets it without the search, one with none gets no bid sheet.</summary>
+    public class BidSheetGeneratorTests
+    {
+        [Fact]
+        public void GetClient_TakesTheOnlyClientOfAUserWhoIsNoManufacturer()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "valmevo" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            try
+            {
+                string file = folder + "BrabeRen.db3";
+                using (SQLiteConnection create = new SQLiteConnection(DBFactory.GetConnectionString(BrandDatabaseType.SqlLite, file, null)))
+                {
+                    create.Open();
+                }
+                var access = new clsDataAccess(BrandDatabaseType.SqlLite, file, folder, Guid.NewGuid(), null, null);
+                Guid user = Guid.NewGuid(), mine = Guid.NewGuid(), other = Guid.NewGuid();
+                using (DbConnection conn = access.GetDBConnection())
+                {
+                    foreach (string sql in new[] {
+                        "INSERT INTO Clients (ClientID, ClientName) VALUES (@Mine, 'Mine')",
+                        "INSERT INTO Clients (ClientID, ClientName) VALUES (@Other, 'Other')",
+                        "INSERT INTO UsersToClients VALUES (@User, @Mine)" })
+                    {
+                        using (var insert = new SQLiteCommand(sql, (SQLiteConnection)conn))
+                        {
+                            insert.Parameters.AddWithValue("@Mine", mine);
+                            insert.Parameters.AddWithValue("@Other", other);
+                            insert.Parameters.AddWithValue("@User", user);
+                            insert.ExecuteNonQuery();
+                        }
+                    }
+                }
+                var appObject = new clsApplicationObject { LocalDataAccess = access, User = new clsUser { UserID = user } };
+
+                Assert.Equal(mine, BidSheetGenerator.GetClient(appObject, null));
+
+                appObject.User = new clsUser { UserID = Guid.NewGuid() };
+                Assert.Equal(Guid.Empty, BidSheetGenerator.GetClient(appObject, null));
+            }
+            finally
+            {
+                SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+            }
+        }
+    }
+}
