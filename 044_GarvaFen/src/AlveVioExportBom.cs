@@ -139,8 +139,8 @@ namespace GarvaFen
         {
             PartBom partBom = oGarbeLia.GetItemMasterInfoByCode(clsApplicationObject.AppConfig.SQLServerConnectionString, part.ID);
             // Extended cost is unit cost times quantity, e.g. cost 2.50 and quantity 4 give 10.00.
-            partBom.ExtendedCost = partBom.ItemCost * part.Value;
-            partBom.ItemQuantity = part.Value;
+            partBom.ExtendedCost = partBom.ItemCost * (float)part.Value;
+            partBom.ItemQuantity = (float)part.Value;
             partBom.PartName = part.ID;
 
             return partBom;

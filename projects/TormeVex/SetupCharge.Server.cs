@@ -8,11 +8,11 @@ namespace TormeVex
     {
         public double DealerPrice { get; set; }
         public string Description { get; set; }
-        public float ListPrice { get; set; }
+        public double ListPrice { get; set; }
         public string Name { get; set; }
         public Guid SetupChargeID { get; set; }
         public bool Custom { get; set; }
-        public float CustomerPrice { get; set; }
+        public double CustomerPrice { get; set; }
         public float FreightCharge { get; set; }
         public float FreightPct { get; set; }
         public bool FreightTaxable { get; set; }

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Data.SQLite;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using System.Windows.Forms;
@@ -88,6 +89,30 @@ namespace ParadigmPlus.Tests
             LoginState eState;
             Assert.Null(Program.SignIn(new clsApplicationConfiguration(null), "demo", "s3cret", out eState));
             Assert.Equal(LoginState.ServerUnavailable, eState);
+        }
+
+        [Fact]
+        public void GarvaFensProgrammingPointsGiveTheCustomerMenuItsEntriesByTheUsersRights()
+        {
+            string sConfig = Path.Combine(ProgramFolder, "BraberenIP.config");
+            File.WriteAllText(sConfig, File.ReadAllText(sConfig).Replace("\"ParadigmPlus.Tests\"", "\"GarvaFen\"").Replace("ParadigmPlus.Tests.LaunchRecorder", "GarvaFen.ProgrammingPoints")
+                .Replace("AllowUsageAsVendorSystem=\"true\"", ""));
+            File.WriteAllText(Path.Combine(m_sData, "Users.xml"), File.ReadAllText(Path.Combine(m_sData, "Users.xml"))
+                .Replace("<OwnQuotes value=\"1\" />", "<CALRILIN_CanScheduleDelayedRelease value=\"1\" /><CNR_AccessToDiscountWindow value=\"1\" />"));
+            LoginState eState;
+            clsApplicationObject oAppObject = Program.SignIn(new clsApplicationConfiguration(null), "demo", "s3cret", out eState);
+            AProgrammingPoints oProgrammingPoints = Program.LoadProgrammingPoints(oAppObject.AppConfig);
+            Assert.IsType<GarvaFen.ProgrammingPoints>(oProgrammingPoints);
+            oProgrammingPoints.BeforeLaunchBraberen(new BeforeLaunchBraberenInfo(oAppObject));
+
+            using (Form1 oForm = new Form1(oAppObject, oProgrammingPoints))
+            {
+                oForm.Show();
+                MenuItem oCustomer = oForm.Menu.MenuItems.Cast<MenuItem>().Single(m => m.Text == "&Customer");
+                Assert.Equal(new[] { "Delayed Release", "Edit Discounts..." }, oCustomer.MenuItems.Cast<MenuItem>().Select(m => m.Text));
+                // The discounts are edited in the Braberen database, which this configuration doesn't name.
+                Assert.Equal("Can't find Braberen database.", MessageBoxCloser.Run(() => oCustomer.MenuItems[1].PerformClick()));
+            }
         }
 
         [Fact]
