@@ -86,13 +86,13 @@ namespace WeltaRiaEditor
                 // All stored values for this question and type are removed before the non-blank
                 // rows are written, so a field cleared in the grid ends with no value. This runs
                 // only after validation passes.
-                m_AO.DataAccess.DeleteQuestionExtraValues(m_gQuestionID, m_bExtraFieldType);
+                m_AO.DataAccess.DeleteQuestionExtraValues(m_gQuestionID, m_bExtraFieldType, 0);
 
                 foreach (DataGridViewRow oRow in dgvExtraFields.Rows)
                 {
                     if (oRow.Cells["FieldName"].Value != null && !string.IsNullOrEmpty((string)oRow.Cells["Value"].Value))
                     {
-                        m_AO.DataAccess.AddEditQuestionExtraValues(m_gQuestionID, m_bExtraFieldType, oRow.Cells["FieldName"].Value.ToString(), oRow.Cells["Value"].Value.ToString());
+                        m_AO.DataAccess.AddEditQuestionExtraValues(m_gQuestionID, m_bExtraFieldType, oRow.Cells["FieldName"].Value.ToString(), oRow.Cells["Value"].Value.ToString(), 0);
                     }
                 }
                 

@@ -336,6 +336,12 @@ namespace WeltaRiaEditor
         MullMirror,
         WindowGroupDimension,
         WindowsetLayout,
+        // 278, 271, 239: members of another version
+        MULT_SPEC_TYPE_GENERAL = MullType,
+        MULT_SPEC_OPTIONS_GENERAL = MullOption,
+        MULT_SPEC_VALUE_GENERAL = MullValue,
+        MULT_SPEC_CUSTOM_VALUE_GENERAL = MullCustomValue,
+        MULT_SPEC_MIRROR = MullMirror,
     }
     
     /// <summary>

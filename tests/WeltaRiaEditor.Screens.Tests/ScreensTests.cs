@@ -1,5 +1,6 @@
 using System;
 using System.ComponentModel;
+using System.Linq;
 using System.Windows.Forms;
 using WeltaRiaEditor;
 using Xunit;
@@ -123,6 +124,66 @@ namespace WeltaRiaEditor.Screens.Tests
             status.Clear();
             status.Update("next");
             Assert.Equal("next", list.Items[0].Text);
+        }
+
+        private class ExtraFieldsDataAccess : System.Runtime.Remoting.Proxies.RealProxy
+        {
+            public readonly System.Collections.Generic.List<string> Calls = new System.Collections.Generic.List<string>();
+
+            public ExtraFieldsDataAccess() : base(typeof(WeltaRiaEditor.Data.IEditorDataAccess)) { }
+
+            public override System.Runtime.Remoting.Messaging.IMessage Invoke(System.Runtime.Remoting.Messaging.IMessage msg)
+            {
+                var call = (System.Runtime.Remoting.Messaging.IMethodCallMessage)msg;
+                object result = null;
+                if (call.MethodName == "LoadAllQuestionExtraFields")
+                    result = new System.Collections.Generic.List<QuestionExtraField>
+                    {
+                        new QuestionExtraField { Name = "Finish", Required = false, Values = new System.Collections.Generic.List<QuestionExtraFieldValue> { new QuestionExtraFieldValue { Value = "Black" }, new QuestionExtraFieldValue { Value = "White" } } },
+                        new QuestionExtraField { Name = "Code", Values = new System.Collections.Generic.List<QuestionExtraFieldValue>() },
+                    };
+                else if (call.MethodName == "GetQuestionExtraValues")
+                    result = new QuestionExtraValueList
+                    {
+                        new QuestionExtraValue { QuestionID = Guid.Empty, FieldName = "Finish", Value = "White" },
+                        new QuestionExtraValue { QuestionID = Guid.Empty, FieldName = "Code", Value = "C1" },
+                        new QuestionExtraValue { QuestionID = Guid.NewGuid(), FieldName = "Finish", Value = "Black" },
+                    };
+                else
+                    Calls.Add(call.MethodName + "(" + string.Join(", ", call.Args) + ")");
+                return new System.Runtime.Remoting.Messaging.ReturnMessage(result, call.Args, call.Args.Length, call.LogicalCallContext, call);
+            }
+        }
+
+        [Fact]
+        public void MullTypeExtraFieldsFromTheMullSettingsAreReplacedByTheNonBlankValuesOfTheGrid()
+        {
+            // The editor's app object over a data access held in memory (its own needs a PK database server).
+            var dataAccess = new ExtraFieldsDataAccess();
+            var editor = (EditorAppObject)System.Runtime.Serialization.FormatterServices.GetUninitializedObject(typeof(EditorAppObject));
+            typeof(EditorAppObject).GetField("m_oEditorDA", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).SetValue(editor, dataAccess.GetTransparentProxy());
+            object[] shown = null;
+            var timer = new Timer { Interval = 50 };
+            timer.Tick += (s, e) =>
+            {
+                // The mull settings dialog's extra fields dialog, once it is open.
+                var form = Application.OpenForms.OfType<FormAssignExtraFields>().FirstOrDefault();
+                if (form == null) return;
+                timer.Stop();
+                var grid = (DataGridView)form.Controls["panel1"].Controls["dgvExtraFields"];
+                // A saved value that is no longer one of the field's values is still offered.
+                shown = new[] { grid.Rows[0].Cells[1].Value, grid.Rows[1].Cells[1].Value, ((DataGridViewComboBoxCell)grid.Rows[1].Cells[1]).Items.Count };
+                grid.Rows[0].Cells[1].Value = "";
+                ((Button)form.Controls["panel2"].Controls["btnAccept"]).PerformClick();
+            };
+            using (var general = new frmMullGeneral(editor))
+            {
+                general.Show();
+                timer.Start();
+                ((Button)general.Controls.Find("btnMullTypeAssignExtraFields", true)[0]).PerformClick();
+            }
+            Assert.Equal(new object[] { "White", "C1", 2 }, shown);
+            Assert.Equal(new[] { $"DeleteQuestionExtraValues({Guid.Empty}, {QuestionExtraFieldType.MullType}, 0)", $"AddEditQuestionExtraValues({Guid.Empty}, {QuestionExtraFieldType.MullType}, Code, C1, 0)" }, dataAccess.Calls);
         }
     }
 }

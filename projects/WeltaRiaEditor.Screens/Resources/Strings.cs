@@ -31,6 +31,7 @@ namespace WeltaRiaEditor
         internal static string EnterNumberForLitespeedHeadOffestField { get { return Get("EnterNumberForLitespeedHeadOffestField"); } }
         internal static string EnterNumberForLitespeedSideOffestField { get { return Get("EnterNumberForLitespeedSideOffestField"); } }
         internal static string EnterNumberForMinimumDistanceField { get { return Get("EnterNumberForMinimumDistanceField"); } }
+        internal static string ExtraFieldsMarkedRequireData { get { return Get("ExtraFieldsMarkedRequireData"); } }
         internal static string EnterValueForIntegerID { get { return Get("EnterValueForIntegerID"); } }
         internal static string EnterValueForLeadTimeField { get { return Get("EnterValueForLeadTimeField"); } }
         internal static string EnterValueForOrderField { get { return Get("EnterValueForOrderField"); } }
