@@ -1,6 +1,7 @@
 // Namespaces that 239's screens import and that no built project declares (an empty namespace of
 // another assembly is not seen here): nothing in these files is taken from them.
 namespace ZALDETIA.Administrative { }
+namespace ApplicationObject { }
 namespace ZALDETIA.BusinessLogic { }
 namespace ZALDETIA.BusinessLogic.Helpers { }
 namespace WeltaRiaEditor.BusinessObjects { }

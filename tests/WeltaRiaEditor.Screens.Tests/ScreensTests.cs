@@ -108,6 +108,30 @@ namespace WeltaRiaEditor.Screens.Tests
         }
 
         [Fact]
+        public void ClientToBrandMappingListsNothingWhenItsDatabasesCannotBeReached()
+        {
+            // Both databases are this machine's, on a port no server listens on.
+            const string unreachable = "Server=127.0.0.1,1;Database=Parts;User ID=editor;Password=editor;Connect Timeout=2";
+            Exception error = null;
+            System.Threading.ThreadExceptionEventHandler handler = (s, e) => error = e.Exception;
+            Application.ThreadException += handler;
+            try
+            {
+                using (var mapping = new WeltaRiaEditor.Parts.ClientToBrandMappingForm(unreachable, unreachable, true))
+                {
+                    mapping.Show();
+                    Assert.IsAssignableFrom<System.Data.Common.DbException>(error);
+                    Assert.Empty(((ListBox)mapping.Controls["listBox_Clients"]).Items);
+                    Assert.Empty(((ListBox)mapping.Controls["listBox_AvailableBrands"]).Items);
+                }
+            }
+            finally
+            {
+                Application.ThreadException -= handler;
+            }
+        }
+
+        [Fact]
         public void StatusMessageIndentsAppendsAndReplacesLines()
         {
             var list = new ListView();

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace TormeVex.ConfiguratorAndEditor
 {
     /// <summary>The tags of product tree nodes that the user's security hides.</summary>
-    public class TreeTagList : System.Collections.Generic.List<TreeTag>
+    public partial class TreeTagList : System.Collections.Generic.List<TreeTag>
     {
 
         /// <summary>Reads the tags of a tree node's tag text: XML whose children each hold a Name and a Value.</summary>

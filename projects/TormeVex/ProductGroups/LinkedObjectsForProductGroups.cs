@@ -155,5 +155,6 @@ namespace TormeVex.ProductGroups
         AccessoryDimAnswer,
         AttributeValue,
         WrapQuestionLaneProducts,
+        Tree = TreeNode,
     }
 }

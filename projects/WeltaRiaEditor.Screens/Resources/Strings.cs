@@ -18,10 +18,13 @@ namespace WeltaRiaEditor
         private static string Get(string name) { return ResourceManager.GetString(name); }
 
         internal static string AreYouSureYouWantToDelete { get { return Get("AreYouSureYouWantToDelete"); } }
+        internal static string AssociatedBrands { get { return Get("AssociatedBrands"); } }
         internal static string BackendNameAlreadyExist { get { return Get("BackendNameAlreadyExist"); } }
         internal static string BackendNameExceededCharLimit { get { return Get("BackendNameExceededCharLimit"); } }
         internal static string BackendNameRequired { get { return Get("BackendNameRequired"); } }
         internal static string CannotSaveInvalidData { get { return Get("CannotSaveInvalidData"); } }
+        internal static string ClientGroups { get { return Get("ClientGroups"); } }
+        internal static string Clients { get { return Get("Clients"); } }
         internal static string DisplayNameRequired { get { return Get("DisplayNameRequired"); } }
         internal static string DoYouWantToSave { get { return Get("DoYouWantToSave"); } }
         internal static string EnterNumberForBarThicknessField { get { return Get("EnterNumberForBarThicknessField"); } }
@@ -31,6 +34,7 @@ namespace WeltaRiaEditor
         internal static string EnterNumberForLitespeedHeadOffestField { get { return Get("EnterNumberForLitespeedHeadOffestField"); } }
         internal static string EnterNumberForLitespeedSideOffestField { get { return Get("EnterNumberForLitespeedSideOffestField"); } }
         internal static string EnterNumberForMinimumDistanceField { get { return Get("EnterNumberForMinimumDistanceField"); } }
+        internal static string ExcludedBrands { get { return Get("ExcludedBrands"); } }
         internal static string ExtraFieldsMarkedRequireData { get { return Get("ExtraFieldsMarkedRequireData"); } }
         internal static string EnterValueForIntegerID { get { return Get("EnterValueForIntegerID"); } }
         internal static string EnterValueForLeadTimeField { get { return Get("EnterValueForLeadTimeField"); } }
