@@ -3,7 +3,7 @@ using System.Collections;
 using System.Globalization;
 using System.Windows.Forms;
 
-namespace ZALDETIA.SchedulerNET
+namespace TormeVex
 {
     /// <summary>
     /// Sorts list view items by one column's text, read as the column's type (a number or a date
