@@ -152,4 +152,44 @@ Public Class QuestionFilteringTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheUnitFilterOffersAnEntryDoorKitOnlyItsDoorPartTypes()
+        Using database As New LocalDatabase()
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            ' The unit as the data access hands it out: its library and its product tree's name.
+            asUnit.DataAccess = database.Open()
+            Dim tree As New System.Data.DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Entry Door", 0)
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            asUnit.PropertyBag = New System.Collections.Hashtable
+            asUnit.SeriesName = "Classic Series"
+            Dim windowset As New Windowset With {.Name = "Entry Door", .DisplayName = "Entry Door"}
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            For Each name In {"Display", "Lineal-Bulk Parts", "myQ Pet Portal", "myQ Pet Portal Site Verification"}
+                asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = name})
+            Next
+            Dim unitGroup As New QuestionGroup With {.BackendName = "Unit"}
+            Dim unitType As New Question With {.BackendName = "Unit Type", .QuestionType = QuestionTypes.Standard_Question, .Visible = True}
+            unitType.Answers.Add(New Answer With {.BackendName = "Component Part Kit", .Visible = True})
+            unitType.CurrentAnswer = unitType.Answers(0)
+            Dim partType As New Question With {.BackendName = "Component Part Type", .QuestionType = QuestionTypes.Standard_Question, .Visible = False}
+            For Each name In {"Deadbolt", "Door Hinges", "PDL Kit", "Hardware"}
+                partType.Answers.Add(New Answer With {.BackendName = name, .Visible = True})
+            Next
+            unitGroup.Questions.Add(unitType)
+            unitGroup.Questions.Add(partType)
+            asUnit.QuestionGroups.Add(unitGroup)
+
+            ' As the grille rating script runs it: by library ID and class name, through the unit's library.
+            asUnit.LibraryObject.RunPKLibraryClassFunction(1003, "WindowQuestionFiltering_Unit", "QuestionFilters_Unit", New Object() {unit})
+
+            Assert.True(partType.Visible)
+            Assert.Equal({"Deadbolt", "Door Hinges"}, partType.Answers.Where(Function(a) a.Visible).Select(Function(a) a.BackendName).ToArray())
+        End Using
+    End Sub
+
 End Class

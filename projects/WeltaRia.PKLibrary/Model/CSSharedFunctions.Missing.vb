@@ -37,6 +37,21 @@ Partial Public Class CSSharedFunctions
         Return oWindow IsNot Nothing AndAlso oWindow.ParentWindowset IsNot Nothing AndAlso oWindow.ParentWindowset.Name.Contains("Ixvenex")
     End Function
 
+    ''' <summary>An entry door unit: its windowset's name says so, as the other product checks read it.</summary>
+    Public Shared Function CC_IsEntryDoor(ByVal oWindow As Window) As Boolean
+        Return oWindow IsNot Nothing AndAlso oWindow.ParentWindowset IsNot Nothing AndAlso oWindow.ParentWindowset.Name.Contains("Entry Door")
+    End Function
+
+    ''' <summary>A hardware subdock unit: its windowset's name says so, as the other product checks read it.</summary>
+    Public Shared Function CC_IsHardwareSubdock(ByVal oWindow As Window) As Boolean
+        Return oWindow IsNot Nothing AndAlso oWindow.ParentWindowset IsNot Nothing AndAlso oWindow.ParentWindowset.Name.Contains("Subdock")
+    End Function
+
+    ''' <summary>A wood/metal hardware subdock unit: a subdock whose windowset's name says Wood/Metal.</summary>
+    Public Shared Function CC_IsHardwareSubdockWoodMetal(ByVal oWindow As Window) As Boolean
+        Return CC_IsHardwareSubdock(oWindow) AndAlso oWindow.ParentWindowset.Name.Contains("Wood/Metal")
+    End Function
+
 End Class
 
 ''' <summary>The sub-unit names FindSubUnits is given by kind.</summary>
