@@ -318,12 +318,12 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
 
         For iNumTDL = 0 To oGCNC.TDLLites.Count - 1
           ' oWin is the same object as oSubUnit. Each pass overwrites its Width and Height and
-          ' adds that one instance to the list again.
+          ' adds a glass of that size to the list.
           Dim oWin As Window = oSubUnit
           'take the Window and modify the Height, Width and LiteCount. leave the rest.
           oWin.Width = oGCNC.TDLLites.Item(iNumTDL).CNCSegments.Item(0).Length
           oWin.Height = oGCNC.TDLLites.Item(iNumTDL).CNCSegments.Item(1).Length
-          oLiteList.Add(oWin)
+          oLiteList.Add(New Glass With {.Width = oWin.Width, .Height = oWin.Height})
         Next
 
       End If

@@ -499,7 +499,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                             ' Here the test is reversed, so the bar's non-parallel segment must
                             ' lie on the CNC line. Line CNC segments are tested against every
                             ' non-parallel bar segment, arcs included.
-                            If IsPointOnLine(oSeg, oGBSeg.GetStartPoint) And IsPointOnLine(oSeg, oGBSeg.GetEndPoint) Then
+                            If IsPointOnLine(CType(oSeg, LineSegment), oGBSeg.GetStartPoint) And IsPointOnLine(CType(oSeg, LineSegment), oGBSeg.GetEndPoint) Then
                                 If Not segNonCaps.Contains(oSeg) Then
                                     segNonCaps.Add(oSeg)
                                 End If

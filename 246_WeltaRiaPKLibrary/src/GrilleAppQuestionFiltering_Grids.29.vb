@@ -368,14 +368,14 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                             startCxn = IsPointOnLine(lseg, iSeg1.GetStartPoint)
                             endCxn = IsPointOnLine(lseg, iSeg1.GetEndPoint)
                         Case SegmentTypes.Arc
-                            startCxn = IsPointOnArc(iSeg2, iSeg1.GetStartPoint)
-                            endCxn = IsPointOnArc(iSeg2, iSeg1.GetEndPoint)
+                            startCxn = IsPointOnArc(CType(iSeg2, RadiusSegment), iSeg1.GetStartPoint)
+                            endCxn = IsPointOnArc(CType(iSeg2, RadiusSegment), iSeg1.GetEndPoint)
                     End Select
                 Case SegmentTypes.Arc
                     Select Case iSeg2.SegmentType
                         Case SegmentTypes.Arc
-                            startCxn = IsPointOnArc(iSeg2, iSeg1.GetStartPoint)
-                            endCxn = IsPointOnArc(iSeg2, iSeg1.GetEndPoint)
+                            startCxn = IsPointOnArc(CType(iSeg2, RadiusSegment), iSeg1.GetStartPoint)
+                            endCxn = IsPointOnArc(CType(iSeg2, RadiusSegment), iSeg1.GetEndPoint)
                         Case SegmentTypes.Line
                             Dim lseg As LineSegment = iSeg2
                             startCxn = IsPointOnLine(lseg, iSeg1.GetStartPoint)
@@ -426,7 +426,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                     Case SegmentTypes.Arc
                         For Each dlseg2 As ISegment In Me.SplitDLOSegments
                             If dlseg1 Is dlseg2 Then Continue For
-                            If IsPointOnArc(dlseg1, dlseg2.GetStartPoint) Or IsPointOnArc(dlseg1, dlseg2.GetEndPoint) Then
+                            If IsPointOnArc(CType(dlseg1, RadiusSegment), dlseg2.GetStartPoint) Or IsPointOnArc(CType(dlseg1, RadiusSegment), dlseg2.GetEndPoint) Then
                                 blnNewTDL = False
                                 Dim curTDL As TDLLite = Nothing
                                 curTDL = FindExistingTDL(dlseg1, dlseg2)

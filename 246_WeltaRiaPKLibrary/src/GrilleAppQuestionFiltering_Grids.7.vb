@@ -148,7 +148,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
 			'------------------------------------------------------------------------------
 			'BT-894 Interior Grilles, Interior/External Wide Checkrails
 			'------------------------------------------------------------------------------
-			For currentGrillType = GATypes.Interior To GATypes.External
+			For currentGrillType = GATypes.Interior To GATypes.Exterior
 				'Find the right grille App settings object...          
 				Select Case currentGrillType
 
@@ -158,7 +158,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
 					Case GATypes.Internal
 						currentGrilleAppSettings = oGrilleAppSettings.InternalGrilles
 
-					Case GATypes.External
+					Case GATypes.Exterior
 						currentGrilleAppSettings = oGrilleAppSettings.ExteriorGrilles
 
 				End Select
@@ -188,7 +188,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
 						Case GATypes.Internal
 							sGrillType = "Internal"
 
-						Case GATypes.External
+						Case GATypes.Exterior
 							sGrillType = "Exterior"
 
 					End Select

@@ -3,7 +3,7 @@ using System;
 namespace WeltaRia
 {
     /// <summary>An arc about (CenterX, CenterY), from StartAngle through EndAngle more.</summary>
-    public class RadiusSegment : ISegment
+    public partial class RadiusSegment : ISegment
     {
         public float Radius { get; set; }
         public float CenterX { get; set; }

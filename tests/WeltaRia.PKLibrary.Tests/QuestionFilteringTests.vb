@@ -192,4 +192,28 @@ Public Class QuestionFilteringTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheGrilleFilterPlacesAHungUnitsPanesByHeightAndSideBySidePanesByWidth()
+        Using database As New LocalDatabase()
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            asUnit.DataAccess = database.Open()
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess}
+            asUnit.ParentWindowset = New Windowset With {.Name = "Double Hung"}
+            asUnit.ShortDescription = "Double Hung"
+            Dim upper As New Glass With {.StartX = 0, .StartY = 30}, lower As New Glass With {.StartX = 0, .StartY = 0}
+            asUnit.glass.Add(upper)
+            asUnit.glass.Add(lower)
+            ' As the bills of materials ask for it: by library ID and class name.
+            Dim locate = Function(pane As Glass) CType(asUnit.LibraryObject.RunPKLibraryClassFunction(1008, "GrilleAppQuestionFiltering_Grids", "GetGlassLocation", New Object() {unit, pane}), Location)
+
+            Assert.Equal({Location.Top, Location.Bottom}, {locate(upper), locate(lower)})
+
+            ' Side by side, the panes are ranked by their left edges: of two, the right one is the center.
+            asUnit.ShortDescription = "Casement"
+            upper.StartX = 20 : upper.StartY = 0
+            Assert.Equal({Location.LeftCenter, Location.Center}, {locate(lower), locate(upper)})
+        End Using
+    End Sub
+
 End Class
