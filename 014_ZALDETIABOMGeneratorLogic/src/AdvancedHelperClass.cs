@@ -2231,7 +2231,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             int totalAffected = -1;
             // ID must be a numeric string; Int32.Parse throws otherwise. A null unit returns false
             // without touching the database.
-            if (SourceBaseUnit != null && !IsInUseByRule(Int32.Parse(SourceBaseUnit.ID), WeltaRiaEditor.BOMRuleAction.BOMRecordTypes.RecordType_BaseUnit))
+            if (SourceBaseUnit != null && !IsInUseByRule(Int32.Parse(SourceBaseUnit.ID), WeltaRiaEditor.BOMRuleAction.BOMRecordTypes.BaseUnit))
             {
                 string sqlQueryString = "DELETE FROM BOM_ShortDescID WHERE sd_ID = " + SourceBaseUnit.ID + ";";
                 totalAffected += ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString);
@@ -2248,7 +2248,7 @@ namespace ZALDETIA.BOMGenerator.Logic
 
         public bool RemoveAssembly(Assembly SourceAssembly)
         {
-            if (!IsInUseByRule(Int32.Parse(SourceAssembly.ID), WeltaRiaEditor.BOMRuleAction.BOMRecordTypes.RecordType_Assembly))
+            if (!IsInUseByRule(Int32.Parse(SourceAssembly.ID), WeltaRiaEditor.BOMRuleAction.BOMRecordTypes.Assembly))
             {
                 int totalAffected = -1;
                 string sqlQueryString = "DELETE FROM BOM_Assemblies WHERE asm_ID = " + SourceAssembly.ID + ";";
@@ -2261,12 +2261,12 @@ namespace ZALDETIA.BOMGenerator.Logic
 
         public bool CheckForInstructionReferences(Instruction SourceInstruction)
         {
-            return IsInUseByRule(Int32.Parse(SourceInstruction.ID), WeltaRiaEditor.BOMRuleAction.BOMRecordTypes.RecordType_Instruction);
+            return IsInUseByRule(Int32.Parse(SourceInstruction.ID), WeltaRiaEditor.BOMRuleAction.BOMRecordTypes.Instruction);
         }
 
         public bool RemoveInstruction(Instruction SourceInstruction)
         {
-            if (!IsInUseByRule(Int32.Parse(SourceInstruction.ID), WeltaRiaEditor.BOMRuleAction.BOMRecordTypes.RecordType_Instruction))
+            if (!IsInUseByRule(Int32.Parse(SourceInstruction.ID), WeltaRiaEditor.BOMRuleAction.BOMRecordTypes.Instruction))
             {
                 int totalAffected = -1;
                 string sqlQueryString = "DELETE FROM BOM_Instructions WHERE inst_ID = " + SourceInstruction.ID + ";";
@@ -2306,7 +2306,7 @@ namespace ZALDETIA.BOMGenerator.Logic
 
         public bool RemovePart(Part SourcePart)
         {
-            if (!IsInUseByRule(Int32.Parse(SourcePart.ID), WeltaRiaEditor.BOMRuleAction.BOMRecordTypes.RecordType_Part))
+            if (!IsInUseByRule(Int32.Parse(SourcePart.ID), WeltaRiaEditor.BOMRuleAction.BOMRecordTypes.Part))
             {
                 int totalAffected = -1;
                 string sqlQueryString = "DELETE FROM BOM_Parts WHERE prt_ID = " + SourcePart.ID + ";";
@@ -2318,7 +2318,7 @@ namespace ZALDETIA.BOMGenerator.Logic
 
         public bool RemoveRoutingCode(RoutingCode SourceRoutingCode)
         {
-            if (!IsInUseByRule(Int32.Parse(SourceRoutingCode.ID), WeltaRiaEditor.BOMRuleAction.BOMRecordTypes.RecordType_RoutingCode))
+            if (!IsInUseByRule(Int32.Parse(SourceRoutingCode.ID), WeltaRiaEditor.BOMRuleAction.BOMRecordTypes.RoutingCode))
             {
                 int totalAffected = -1;
                 string sqlQueryString = "DELETE FROM BOM_RoutingCodes WHERE rc_ID = " + SourceRoutingCode.ID + ";";
