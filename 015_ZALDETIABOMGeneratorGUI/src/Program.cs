@@ -77,7 +77,7 @@ namespace ZALDETIA.BOMGenerator.GUI
             defaultBrand.SqlConnectionString = helper.Settings.ConnectionString;
             brandList.Add(defaultBrand);
 
-            brandList.AddRange(BrandsHelper.GetBrands(helper.Settings.ConnectionString, true));
+            brandList.AddRange(BrandsHelper.GetBrands(helper.Settings.ConnectionString, true, BrandStatus.Active, null, false, null));
 
             if (toolsConfig.EnableBrands && toolsConfig.EnableBrandFiltering)
             {

@@ -4,22 +4,18 @@ using System.Collections;
 namespace ZALDETIA.BOMGenerator.Logic
 {
     /// <summary>
-    /// The base of the BOM lists: a collection of one object type that sorts itself by a public
-    /// property of that type (Order where the type has one, else Name), through GenericComparer.
+    /// The base of the BOM lists: a collection of one object type that sorts itself by the public
+    /// property of that type named in SortColumn, through GenericComparer.
     /// </summary>
     public abstract class SortableCollectionBase : CollectionBase
     {
         protected Type SortObjectType { get; set; }
 
+        public string SortColumn { get; set; } = "Name";
+
         public void Sort()
         {
-            Sort(SortObjectType.GetProperty("Order") != null ? "Order" : "Name", GenericComparer.SortOrder.Ascending);
-        }
-
-        public void Sort(string sortColumn, GenericComparer.SortOrder sortOrder)
-        {
-            GenericComparer comparer = new GenericComparer { ObjectType = SortObjectType, SortColumn = sortColumn, SortingOrder = (int)sortOrder };
-            InnerList.Sort(comparer);
+            InnerList.Sort(new GenericComparer { ObjectType = SortObjectType, SortColumn = SortColumn });
         }
     }
 

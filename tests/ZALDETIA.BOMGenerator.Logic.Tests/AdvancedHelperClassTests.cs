@@ -42,15 +42,23 @@ namespace ZALDETIA.BOMGenerator.Logic.Tests
             Assert.Equal(2, unique.Count);
             Assert.Same(frame, unique["1"]);
 
+            assigned.SortColumn = "Order";
             assigned.Sort();
             Assert.Equal(new[] { "Sash", "Frame again", "Frame" }, new[] { assigned[0].Name, assigned[1].Name, assigned[2].Name });
 
             PartList parts = new PartList();
             parts.Add(new Part { ID = "7", Name = "Hinge", Order = 1 });
             parts.Add(new Part { ID = "8", Name = "Lock", Order = 2 });
-            parts.Sort("Name", GenericComparer.SortOrder.Descending);
-            Assert.Equal("Lock", parts[0].Name);
+            parts.Add(new Part { ID = "9", Name = "Frame screw", Order = 3 });
+            parts[0].AssignedInstructions.Add(new Instruction { ID = "5" });
+            parts.Sort();
+            Assert.Equal("Frame screw", parts[0].Name);
             Assert.Equal(1, parts.IndexOf("7"));
+
+            // A copy keeps the item's values, not what is assigned to it.
+            Part copy = (Part)parts["7"].Clone();
+            Assert.Equal("Hinge", copy.Name);
+            Assert.Equal(0, copy.AssignedInstructions.Count);
         }
 
         [Fact]

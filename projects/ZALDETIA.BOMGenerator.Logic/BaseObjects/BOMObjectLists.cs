@@ -44,12 +44,10 @@ namespace ZALDETIA.BOMGenerator.Logic.BaseObjects
             return List.Add(value);
         }
 
-        public void AddRange(IEnumerable<T> values)
+        /// <summary>With addIfExisting false, an ID already there is skipped and -1 returned.</summary>
+        public int Add(T value, bool addIfExisting)
         {
-            foreach (T value in values)
-            {
-                Add(value);
-            }
+            return addIfExisting || !Contains(IDOf(value)) ? Add(value) : -1;
         }
 
         public void Remove(T value)

@@ -872,7 +872,7 @@ namespace ZALDETIA.BOMGenerator.GUI.MUIControls.BaseUnitSelector
                     BackendName = string.Empty,
                     DisplayName = string.Empty,
                     ID = -1,
-                    Type = TemplateTypes.Null
+                    Type = TemplateTypes.NotSpecified
                 };
 
                 // The same empty entry heads every template combo at index 0.
@@ -1076,7 +1076,7 @@ namespace ZALDETIA.BOMGenerator.GUI.MUIControls.BaseUnitSelector
             else
             {
                 // Also shown when the current row is the "<New>" placeholder.
-                MessageBox.Show(Strings.CreateBOMTemplateBeforeAction, this.ParentForm?.Text ?? string.Empty, MessageBoxButtons.OK);
+                MessageBox.Show(Resources.Strings.CreateBOMTemplateBeforeAction, this.ParentForm?.Text ?? string.Empty, MessageBoxButtons.OK);
             }
         }
         /// <summary>
@@ -1260,7 +1260,7 @@ namespace ZALDETIA.BOMGenerator.GUI.MUIControls.BaseUnitSelector
                 RefreshFilteredBaseUnits();
             }
             else if (CurrentBaseUnit == null)
-                MessageBox.Show(Strings.CreateBOMTemplateBeforeAction, this.ParentForm?.Text ?? string.Empty, MessageBoxButtons.OK);
+                MessageBox.Show(Resources.Strings.CreateBOMTemplateBeforeAction, this.ParentForm?.Text ?? string.Empty, MessageBoxButtons.OK);
         }
 
         /// <summary>
