@@ -1,0 +1,28 @@
+using System.Linq;
+using System.Windows.Forms;
+using Xunit;
+using ZALDETIA.BOMGenerator.GUI.MUIControls.BaseUnitSelector;
+using ZALDETIA.BOMGenerator.Logic.BaseObjects;
+
+namespace ZALDETIA.BOMGenerator.GUI.Tests
+{
+    /// <summary>The base unit selector (015) the grid view's properties and the main window pick products with.</summary>
+    public class BaseUnitSelectorTests
+    {
+        [Fact]
+        public void ShortDescriptionCriterionKeepsTheUnitsThatHoldItCaseSensitively()
+        {
+            using (BaseUnitSelector selector = new BaseUnitSelector())
+            {
+                selector.AvailableBaseUnits.Add(new BaseUnit { ID = "1", ShortDescription = "Front Door" });
+                selector.AvailableBaseUnits.Add(new BaseUnit { ID = "2", ShortDescription = "front door" });
+                selector.AvailableBaseUnits.Add(new BaseUnit { ID = "3", ShortDescription = "Casement" });
+                selector.Controls.Find("tbxShortDescription", true)[0].Text = "Door";
+
+                selector.SetAvailableCriteria(new AssemblyList(), new RoutingCodeList(), new InstructionList(), new PartList(), new InstructionList());
+
+                Assert.Equal(new[] { "1" }, selector.CurrentFilteredBaseUnits.Select(u => u.ID));
+            }
+        }
+    }
+}
