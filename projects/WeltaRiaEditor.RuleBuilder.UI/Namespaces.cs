@@ -20,7 +20,6 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Localization { }
 namespace WeltaRiaEditor.RuleBuilder.UI.Properties { }
 namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Base { }
 namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ConditionControls.Base { }
-namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.TargetActionConditionRuleDetailsControl { }
 namespace WeltaRiaEditor.RuleBuilder.Wrapper { }
 namespace WeltaRiaEditor.RuleEngine { }
 namespace WeltaRiaEditor.TemplatesLogicCore.Technology { }

@@ -1,0 +1,190 @@
+using System;
+using System.Collections.Generic;
+using System.Windows.Forms;
+using WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ActionControls;
+using WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.TargetControls;
+
+namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
+{
+    /// <summary>
+    /// The rule details' inner panel (written from RuleDetailsControl's calls and the hosted controls'
+    /// own checks): a rule's type calls for a target control above an action control; the panel shows
+    /// them, joins a target to the action that reads it, and hands each the load, check and save.
+    /// </summary>
+    public class TargetActionConditionRuleDetailsControl : BaseControl
+    {
+        private EditorAppObject _appObject;
+        private SimpleRuleTypes? _shownType;
+        private readonly List<BaseControl> _shown = new List<BaseControl>();
+
+        public event EventHandler AddEditTableLookupClicked;
+
+        public TargetActionConditionRuleDetailsControl()
+        {
+            AutoScroll = true;
+        }
+
+        public void Initialize(EditorAppObject appObject)
+        {
+            _appObject = appObject;
+        }
+
+        public RuleDefinition SourceRuleDefinition { get; set; }
+
+        /// <summary>The target and action controls shown for the rule last loaded, target first.</summary>
+        public IList<BaseControl> ShownControls { get { return _shown; } }
+
+        public override void ReloadCustomFunctions()
+        {
+            foreach (BaseControl control in _shown)
+                control.ReloadCustomFunctions();
+        }
+
+        public override bool AreRuleDetailsValid(RuleDefinition SourceRuleDef, ref RuleDetailValidationErrorManager ValidationErrors)
+        {
+            bool valid = true;
+            foreach (BaseControl control in _shown)
+                valid &= control.AreRuleDetailsValid(SourceRuleDef, ref ValidationErrors);
+            return valid;
+        }
+
+        public override bool LoadRuleDetails(RuleDefinition SourceRuleDef, ref RuleDetailLoadErrorManager LoadErrors)
+        {
+            if (_shownType != SourceRuleDef.RuleType)
+                ShowControlsFor(SourceRuleDef);
+            bool loaded = true;
+            foreach (BaseControl control in _shown)
+                loaded &= control.LoadRuleDetails(SourceRuleDef, ref LoadErrors);
+            return loaded;
+        }
+
+        public override bool SaveDetailsToRule(RuleDefinition SourceRuleDef, ref RuleDetailSaveErrorManager SaveErrors)
+        {
+            bool saved = true;
+            foreach (BaseControl control in _shown)
+                saved &= control.SaveDetailsToRule(SourceRuleDef, ref SaveErrors);
+            return saved;
+        }
+
+        protected virtual void OnAddEditTableLookupClicked()
+        {
+            if (AddEditTableLookupClicked != null)
+                AddEditTableLookupClicked(this, EventArgs.Empty);
+        }
+
+        private void ShowControlsFor(RuleDefinition rule)
+        {
+            foreach (BaseControl control in _shown)
+            {
+                Controls.Remove(control);
+                control.Dispose();
+            }
+            _shown.Clear();
+            _shownType = rule.RuleType;
+            _shown.AddRange(CreateControls(rule));
+            foreach (BaseControl control in _shown)
+            {
+                control.Dock = DockStyle.Top;
+                Controls.Add(control);
+                control.BringToFront();
+            }
+        }
+
+        /// <summary>
+        /// The controls a rule type calls for, in the order the rule types sort their actions
+        /// (RuleDefinition.ReturnNewBlankRuleAction), each matched to the types its own checks name.
+        /// </summary>
+        private IEnumerable<BaseControl> CreateControls(RuleDefinition rule)
+        {
+            SimpleRuleTypes type = rule.RuleType;
+            if (BOMHelperFunctions.IsBOMSimpleRuleType(type) || type == SimpleRuleTypes.BOMSetValue
+                || type == SimpleRuleTypes.BOMSetValueIfBlank || type == SimpleRuleTypes.BOMSetValueIfBlankOrZero)
+            {
+                var action = new BOMValueActionControl();
+                action.Initialize(_appObject.DataAccess);
+                action.AddEditTableLookupClicked += (s, e) => OnAddEditTableLookupClicked();
+                return new BaseControl[] { new BOMTargetControl(), action };
+            }
+            if (type == SimpleRuleTypes.NFRC)
+            {
+                var target = new NFRCTargetControl();
+                var action = new NFRCActionControl();
+                target.Initialize(_appObject.DataAccess);
+                action.Initialize(_appObject.DataAccess);
+                target.SelectedNFRCFieldChanged += action.OnNFRCFieldChange;
+                return new BaseControl[] { target, action };
+            }
+            if (type == SimpleRuleTypes.PriceModifier)
+                return new BaseControl[] { new GroupNameControl { RuleHasConditions = rule.ConditionInformation != null } };
+            if (RuleDefinition.IsPricingRule(type))
+            {
+                var target = new PricingModifierTargetControl();
+                var action = new PricingValueActionControl();
+                target.Initialize(_appObject.DataAccess.GetPricingModifiersLimitedInfo(rule.PriceBookID));
+                action.Initialize(rule.PriceBookID, _appObject.DataAccess);
+                target.SelectedPricingModChanged += (s, e) => action.TargetedPriceModUpdated(target.SelectedPriceMod);
+                return new BaseControl[] { target, action };
+            }
+            if (LimitationRuleHelper.IsLimitationRule(type))
+            {
+                var action = new LimitationActionControl();
+                action.Initialize(_appObject.DataAccess);
+                return new BaseControl[] { action };
+            }
+            if (type == SimpleRuleTypes.SwitchDrawingParametric)
+            {
+                var action = new SwitchDrawingParametricControl();
+                action.Initialize(_appObject.DataAccess);
+                return new BaseControl[] { action };
+            }
+            if (type == SimpleRuleTypes.SetDrawingParameterValue)
+            {
+                var target = new DrawingParameterTargetControl();
+                var action = new DrawingParameterValueActionControl();
+                action.Initialize(_appObject.DataAccess);
+                target.SelectedDrawingParameterChanged += (s, e) => action.SourceParameter = target.GetSelectedParameter();
+                return new BaseControl[] { target, action };
+            }
+            if (type == SimpleRuleTypes.DetailDrawing)
+            {
+                var target = new DetailDrawingTargetControl();
+                var action = new DetailDrawingActionControl();
+                target.Initialize(_appObject.DataAccess);
+                action.Initialize(_appObject);
+                return new BaseControl[] { target, action };
+            }
+            if (type == SimpleRuleTypes.EntryDoorGlassImageLocation || type == SimpleRuleTypes.SwitchEntryDoorGroup)
+                return new BaseControl[] { new EntryDoorActionControl() };
+            if (type == SimpleRuleTypes.WindowTransform)
+                return new BaseControl[] { new TransformActionControl() };
+            if (type == SimpleRuleTypes.SwitchPriceBook)
+                return new BaseControl[] { new SwitchPriceBookControl() };
+            if (type == SimpleRuleTypes.Steps)
+                return new BaseControl[] { new StepsActionControl() };
+
+            // The Q&A rules: a grille target for the grille application and pattern rules, else a
+            // question target; a setting action for the Q&A setting and display property rules,
+            // else the show, enable, hide or disable action, told whether a question or answer is
+            // targeted.
+            bool grille = DisplayPropertyOverrideRuleHelper.IsDisplayPropertyOverrideGrilleRule(type) || type == SimpleRuleTypes.GrilleAppAndPatternFilter
+                || type == SimpleRuleTypes.GrilleAppDefault || type == SimpleRuleTypes.GrillePatternDefault;
+            BaseControl targetControl = grille ? (BaseControl)new GrilleTargetControl() : new QnATargetControl();
+            if (RuleDefinition.IsQASettingRule(type) || DisplayPropertyOverrideRuleHelper.IsDisplayPropertyOverrideRule(type) || DisplayPropertyOverrideRuleHelper.IsDisplayPropertyOverrideGrilleRule(type))
+            {
+                var setting = new QnASettingActionControl();
+                setting.Initialize(_appObject.DataAccess);
+                return new BaseControl[] { targetControl, setting };
+            }
+            var visibility = new ShowEnableHideDisableActionControl();
+            visibility.Initialize(_appObject.DataAccess);
+            var question = targetControl as QnATargetControl;
+            if (question != null)
+            {
+                EventHandler tell = (s, e) => visibility.UpdateFilteringOptionsForTarget(question.SelectedQuestion != null, !string.IsNullOrEmpty(question.SelectedAnswer.Key));
+                question.SelectedQuestionChanged += tell;
+                question.SelectedAnswerChanged += tell;
+            }
+            return new BaseControl[] { targetControl, visibility };
+        }
+    }
+}
