@@ -1149,6 +1149,7 @@ namespace WeltaRiaEditor
         BOMSetValueIfBlankOrZero,
         PriceModifier,
         QCTargetCondition,
+        ModelRule,
         WindowDrawing = DetailDrawing,
         WindowDrawingParametric = SwitchDrawingParametric,
         WindowDrawingParameters = SetDrawingParameterValue,
@@ -1156,6 +1157,7 @@ namespace WeltaRiaEditor
         WindowQuestionSetting = WindowQASetting,
         Wrap = WrappingQAFilter,
         DetailDrawingDrawingRuleAction = DetailDrawing,
+        DetailDrawings = DetailDrawing,
     }
     
     /// <summary>

@@ -5,7 +5,7 @@ namespace TormeVex
 	/// <summary>
 	/// The suite's message box: the text is word-wrapped to the box, and the button pressed is returned.
 	/// </summary>
-	public static class ZALDETIABox
+	public static partial class ZALDETIABox
 	{
 		public static DialogResult Show(string text, string caption, MessageBoxButtons buttons)
 		{

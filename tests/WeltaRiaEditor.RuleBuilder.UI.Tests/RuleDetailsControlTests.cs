@@ -3,8 +3,6 @@ using System.Reflection;
 using System.Runtime.Serialization;
 using System.Windows.Forms;
 using WeltaRiaEditor.Data;
-using WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ActionControls;
-using WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.TargetControls;
 using Xunit;
 
 namespace WeltaRiaEditor.RuleBuilder.UI.Tests
@@ -12,7 +10,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
     public class RuleDetailsControlTests
     {
         [Fact]
-        public void ARuleOpenedInTheDetailsShowsTheControlsItsTypeCallsForAndSavesThroughThem()
+        public void ARuleOpenedInTheDetailsFormShowsTheControlsItsTypeCallsForAndSavesThroughThem()
         {
             // The editor's app object over a data access with no lookups, without its database start.
             var appObject = (EditorAppObject)FormatterServices.GetUninitializedObject(typeof(EditorAppObject));
@@ -20,29 +18,22 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 .SetValue(appObject, (IEditorDataAccess)new ActionControlTests.NoLookupsDataAccess().GetTransparentProxy());
             var group = new RuleDefinition { RuleType = SimpleRuleTypes.PriceModifier, GroupName = "Mulls", PriceModType = PriceModTypes.PerMull, ActionInformation = new PricingRuleAction() };
             var nfrc = new RuleDefinition { RuleType = SimpleRuleTypes.NFRC, ActionInformation = new ActionInformation { Action = SRActions.Set, TargetQuestion = new SimpleRuleQuestion { AnswerValue = "0.30" } } };
-            using (var form = new Form())
-            {
-                var details = new RuleDetailsControl();
-                details.Initialize(appObject);
-                form.Controls.Add(details);
-                form.Show();
-                var loadErrors = new RuleDetailLoadErrorManager();
+            var form = new Forms.RuleDetailsForm(false, appObject);
+            form.Show();
 
-                Assert.True(details.LoadRuleDetails(nfrc, ref loadErrors));
-                Assert.Single(details.Controls.Find("cboNFRCField", true));
-                Assert.Single(details.Controls.Find("rbAppend", true));
+            form.SourceRuleDefinition = nfrc;
+            Assert.Single(form.Controls.Find("cboNFRCField", true));
+            Assert.Single(form.Controls.Find("rbAppend", true));
 
-                Assert.True(details.LoadRuleDetails(group, ref loadErrors));
-                Assert.Empty(details.Controls.Find("cboNFRCField", true));
-                var name = (TextBox)details.Controls.Find("txtGroupName", true).Single();
-                Assert.Equal("Mulls", name.Text);
-                name.Text = "Glass";
-                var validationErrors = new RuleDetailValidationErrorManager();
-                Assert.True(details.AreRuleDetailsValid(group, ref validationErrors));
-                var saveErrors = new RuleDetailSaveErrorManager();
-                Assert.True(details.SaveDetailsToRule(group, ref saveErrors));
-                Assert.Equal("Glass", group.GroupName);
-            }
+            form.SourceRuleDefinition = group;
+            Assert.Empty(form.Controls.Find("cboNFRCField", true));
+            var name = (TextBox)form.Controls.Find("txtGroupName", true).Single();
+            Assert.Equal("Mulls", name.Text);
+            name.Text = "Glass";
+            ((Button)form.Controls.Find("btnSave", true).Single()).PerformClick();
+            Assert.Equal(DialogResult.OK, form.DialogResult);
+            Assert.True(form.IsDisposed);
+            Assert.Equal("Glass", group.GroupName);
         }
     }
 }
