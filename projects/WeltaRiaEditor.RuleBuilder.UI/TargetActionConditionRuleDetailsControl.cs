@@ -31,9 +31,6 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
 
         public RuleDefinition SourceRuleDefinition { get; set; }
 
-        /// <summary>The target and action controls shown for the rule last loaded, target first.</summary>
-        public IList<BaseControl> ShownControls { get { return _shown; } }
-
         public override void ReloadCustomFunctions()
         {
             foreach (BaseControl control in _shown)
