@@ -1155,6 +1155,7 @@ namespace WeltaRiaEditor
         BOMSetValueIfBlankOrZero,
         PriceModifier,
         QCTargetCondition,
+        ModelRule,
         WindowDrawing = DetailDrawing,
         WindowDrawingParametric = SwitchDrawingParametric,
         WindowDrawingParameters = SetDrawingParameterValue,
@@ -1162,6 +1163,7 @@ namespace WeltaRiaEditor
         WindowQuestionSetting = WindowQASetting,
         Wrap = WrappingQAFilter,
         DetailDrawingDrawingRuleAction = DetailDrawing,
+        DetailDrawings = DetailDrawing,
     }
     
     /// <summary>
