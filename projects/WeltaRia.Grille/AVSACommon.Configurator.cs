@@ -67,5 +67,8 @@ namespace WeltaRia
                 if (FrameDimensions[i] != null)
                     FrameDimensions[i].Value = TipToTipDimensions[i].Value;
         }
+
+        /// <summary>The client stock unit of the mulled unit's line (172 sets it by the line's number).</summary>
+        public int ClientStockUnitID { get; set; }
     }
 }

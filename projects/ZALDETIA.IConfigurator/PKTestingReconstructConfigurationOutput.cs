@@ -1,6 +1,6 @@
 namespace WeltaRia
 {
-    public class PKTestingReconstructConfigurationOutput
+    public partial class PKTestingReconstructConfigurationOutput
     {
     }
 }

@@ -367,7 +367,7 @@ namespace WeltaRia
 		    // sixty-fourth. The measurement-type setters below overwrite these members one at a
 		    // time.
 		    NumericDisplayParameters = new NumericDisplayParameters(ManufacturerMeasurementTypes.Fraction, ManufacturerMeasurementTypes.Fraction,
-		        CommonFunctions.GetTolerance(MeasurementTypesFractionTolerance.SixtyFourth));
+		        CommonLibrary.UserPreferences.GetTolerance(MeasurementTypesFractionTolerance.SixtyFourth));
 		}
 
         public Log.LogUtility CallerVerboseDebugLog {

@@ -238,6 +238,7 @@ namespace WeltaRia
         Dec2015To2016,
         Jul2009To2010,
         Version44,
-        Version40
+        Version40,
+        Version57
     }
 }

@@ -59,7 +59,7 @@ namespace WeltaRia.BusinessLogic
 namespace TormeVex
 {
     /// <summary>The e-mail messages of a configuration, one list per mull window group (EmailMessagesNoDomain).</summary>
-    public class EmailMessageGroup
+    public partial class EmailMessageGroup
     {
     }
 }
@@ -101,17 +101,17 @@ namespace ApplicationQuery.Broker
     }
 
     /// <summary>A query for one value.</summary>
-    public class SingleValueQuery
+    public partial class SingleValueQuery
     {
     }
 
     /// <summary>A query over a context.</summary>
-    public class ContextQuery
+    public partial class ContextQuery
     {
     }
 
     /// <summary>The configurator's cache of query results.</summary>
-    public class Net4Cache<T>
+    public partial class Net4Cache<T>
     {
     }
 }
