@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex
 {
-    public class ImageOverlayTreeNode
+    public partial class ImageOverlayTreeNode
     {
         public InTreeTypes TreeType { get; set; }
 

@@ -8,6 +8,8 @@ namespace WeltaRia
         MRULoading = 2,
         PKCacheHit = 4,
         PKCacheMiss = 8,
-        ClassesAddedToTheCache = 16
+        ClassesAddedToTheCache = 16,
+        Disabled = None,
+        IndividualClasses = 32
     }
 }

@@ -62,7 +62,7 @@ namespace WeltaRia
             AWindowset wTemp;
             AWindowGroup windowGroup;
             
-            WeltaRia.ZALRAZO.SGConfigureShape frm;
+            DEC.SGConfigureShape frm;
             
             Cursor.Current = Cursors.WaitCursor;
             windowGroup = (AWindowGroup)oDA.GetWindowGroupStandardObject();

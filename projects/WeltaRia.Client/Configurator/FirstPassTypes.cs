@@ -32,8 +32,8 @@ namespace WeltaRia
 
 namespace WeltaRia.CommonPLLogic
 {
-    /// <summary>The stained glass a window holds (DisplaySGBOM casts a window's StainedGlassObj to it).</summary>
-    public class StainedGlass
+    /// <summary>The stained glass a window holds (DisplaySGBOM casts a window's StainedGlassObj to it): the model's AStainedGlass.</summary>
+    public class StainedGlass : AStainedGlass
     {
     }
 }

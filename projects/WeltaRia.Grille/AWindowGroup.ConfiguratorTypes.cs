@@ -1,0 +1,13 @@
+using WeltaRia.WebServicesCommon;
+
+namespace WeltaRia
+{
+    public abstract partial class AWindowGroup
+    {
+        /// <summary>The group's text for saving (172's three-argument form): no hash, no stock unit hashing.</summary>
+        public string GetSerialization(bool LookAtWrapUnitSeparately, bool RecalculateGrouping, int PKVersion)
+        {
+            return GetSerialization(LookAtWrapUnitSeparately, RecalculateGrouping, PKVersion, new PKSerializationParams());
+        }
+    }
+}
