@@ -1,7 +1,7 @@
 namespace TormeVex.PKConformanceRules
 {
     /// <summary>The PK environment a rule runs against: its database and its images folder.</summary>
-    public class PKEnvironment
+    public partial class PKEnvironment
     {
         public string ParadigmPlusConnectionString { get; set; }
         public string PKImagesPath { get; set; }

@@ -1,7 +1,7 @@
 namespace TormeVex
 {
     /// <summary>How a brand's assessment grid is laid out.</summary>
-    public class AssessmentTQGridConfiguration
+    public partial class AssessmentTQGridConfiguration
     {
     }
 }

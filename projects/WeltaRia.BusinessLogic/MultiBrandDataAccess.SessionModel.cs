@@ -1,3 +1,4 @@
+using System.Linq;
 using System.Collections.Generic;
 using WeltaRia.Data;
 
@@ -14,7 +15,7 @@ namespace WeltaRia.BusinessLogic
         /// <summary>The brands whose products a user may select: each brand's data access.</summary>
         public IEnumerable<IAppDataAccess> ProductSelectionBrands
         {
-            get { return All.Values; }
+            get { return ActiveBrandIDs == null ? All.Values : ActiveBrandIDs.Where(All.ContainsKey).Select(id => All[id]); }
         }
     }
 }

@@ -79,8 +79,8 @@ namespace WeltaRia
         public TormeVex.NameValue.clsNamefValueList AvailableDiscounts { get; set; } = new TormeVex.NameValue.clsNamefValueList();
         public TormeVex.NameValue.clsNamefValueList Discounts { get; set; } = new TormeVex.NameValue.clsNamefValueList();
 
-        /// <summary>The price modifiers of the line item.</summary>
-        public TormeVex.NameValue.clsNamefValueList PricingModifiers { get; set; } = new TormeVex.NameValue.clsNamefValueList();
+        /// <summary>The price modifiers of the line item (clsNameValueVisible), as the configurator reads them.</summary>
+        public System.Collections.ArrayList PricingModifiers { get; set; } = new System.Collections.ArrayList();
 
         /// <summary>Applies a discount of that amount, replacing one of the same name when Replace is set.</summary>
         public void AddDiscount(string Name, float Value, bool Replace)

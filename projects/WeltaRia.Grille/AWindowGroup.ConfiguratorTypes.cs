@@ -9,5 +9,11 @@ namespace WeltaRia
         {
             return GetSerialization(LookAtWrapUnitSeparately, RecalculateGrouping, PKVersion, new PKSerializationParams());
         }
+
+        /// <summary>The limitations with the user prompt rules (172's four-argument form): the model keeps all the rules' findings together.</summary>
+        public LimitationList CalcAllLimitations(bool pkRules, bool decRules, bool forEdit, bool userPromptRules)
+        {
+            return CalcAllLimitations(pkRules, decRules, forEdit);
+        }
     }
 }

@@ -71,7 +71,7 @@ namespace WeltaRia.ProgrammingPoints
     {
         public CustomConfiguratorProductGroupsSettings(clsApplicationObject appObject, clsQuotation quote) : base(appObject, quote) { }
 
-        public Dictionary<string, clsProductGroup> ProductGroupsByName { get; set; }
+        public IDictionary<string, clsProductGroup> ProductGroupsByName { get; set; }
         public bool DebugMode { get; set; }
         public Guid ClientID { get; set; }
     }

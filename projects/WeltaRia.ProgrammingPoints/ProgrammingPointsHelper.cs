@@ -4,7 +4,7 @@ using ZALDETIA.ApplicationConfiguration;
 
 namespace WeltaRia.ProgrammingPoints
 {
-    public static class ProgrammingPointsHelper
+    public static partial class ProgrammingPointsHelper
     {
         /// <summary>
         /// The customer's programming points: class ProgrammingPointClass of assembly

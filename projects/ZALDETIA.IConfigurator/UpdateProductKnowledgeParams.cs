@@ -24,8 +24,8 @@ namespace WeltaRia
         }
 
         public UpdateProductKnowledgeParams(TormeVex.Quotation.clsLineItemMaster lineItemMaster, string changesXML,
-            bool ignoreChangedPKData, bool runNomenclaturePKTest, bool forCopy, bool calculateQASnapshot,
-            string inputQASnapshotSerialized, bool answerUnansweredQuestions)
+            bool ignoreChangedPKData, bool runNomenclaturePKTest = false, bool forCopy = false, bool calculateQASnapshot = false,
+            string inputQASnapshotSerialized = null, bool answerUnansweredQuestions = false)
         {
             SerializedLineItemMaster = lineItemMaster.GetSerialization();
             ChangesXML = changesXML;

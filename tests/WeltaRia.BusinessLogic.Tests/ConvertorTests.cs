@@ -27,7 +27,7 @@ namespace WeltaRia.BusinessLogic.Tests
         {
             var common = new TestCommon { ShortDescription = description, ProductCode = description.Substring(0, 1), CustomProcess = special };
             foreach (float modifier in priceModifiers)
-                common.PricingModifiers.Add(new clsNamefValue("mod", modifier, Guid.NewGuid()));
+                common.PricingModifiers.Add(new clsNameValueVisible("mod", modifier.ToString(System.Globalization.CultureInfo.InvariantCulture), true));
             return new AMullWindowGroup { ID = Guid.NewGuid(), CommonDLL = common };
         }
 
@@ -51,7 +51,7 @@ namespace WeltaRia.BusinessLogic.Tests
             var group = Group(Unit("Casement", false, 100f, 25.5f), Unit("Picture", true, 80f));
 
             var line = new Convertor(false, null, true).ConvertWGToLIMForNewLine(shell, group, ConfigurationStatus.Configured, null, false, false, false,
-                Versions(), false, "Special", 5, InitialConfigurationMethods.ProductSelection, false);
+                Versions(), null, "Special", 5, InitialConfigurationMethods.ProductSelection, false);
 
             Assert.Equal(new object[] { shell.LineItemMasterID, 40, 3f, "<windowgroup pk=\"7\" />", 7 },
                 new object[] { line.LineItemMasterID, line.Number, line.Quantity, line.UnitConfiguration, line.PKVersionNumber });
@@ -70,7 +70,7 @@ namespace WeltaRia.BusinessLogic.Tests
             old.LineItems.Add(new clsLineItem { LineItemID = unit.ID, Number = 12, OverrideDealerPrice = true, DealerPrice = 90 });
 
             var line = new Convertor(false, null, true).ConvertWGToLIMForEditLine(old, Group(unit), ConfigurationStatus.Configured, null, true, false,
-                Versions(), false, "Special", 5, InitialConfigurationMethods.ProductSelection, false);
+                Versions(), null, "Special", 5, InitialConfigurationMethods.ProductSelection, null);
 
             Assert.Equal(new object[] { 12, 90.0, true }, new object[] { line.LineItems[0].Number, line.LineItems[0].DealerPrice, line.LineItems[0].OverrideDealerPrice });
         }

@@ -731,7 +731,7 @@ namespace WeltaRia
                     existingUnit_wg.Context = WindowGroupContexts.CartAdd;
                     existingUnit_wg.ScreensRequired = bScreensRequired;
                 }
-                if (RunAssessmentConfigurator(lim_wg, lim_ws, ref lom, addingStandard:false, windowSetStandardID:Guid.Empty, windowsetCatgeory:string.Empty, assessmentType:AssessmentTQSpecialColumnType.NoSpecialColumns, existingTQAssessmentUnit:existingUnit_wg, isAssessmentMode:oParams.InAssessmentMode))
+                if (RunAssessmentConfigurator(lim_wg, lim_ws, ref lom, false, Guid.Empty, string.Empty, AssessmentTQSpecialColumnType.NoSpecialColumns, existingUnit_wg, oParams.InAssessmentMode))
                     m_iReturnCode = ConfiguratorReturnCode.ReturnData;
                 else
                     m_iReturnCode = ConfiguratorReturnCode.Cancel;

@@ -758,7 +758,7 @@ namespace WeltaRia
                 WindowSetID = WSID
             };
 
-            var oWindowsetObject = businessLogic.RetrieveChosenWindowsetObject(retrieveOptions, wg, false, false);
+            var oWindowsetObject = businessLogic.RetrieveChosenWindowsetObject(retrieveOptions.WindowSetID, retrieveOptions.BrandID, wg, false, false);
 
             // Windowgroup is replaced only once the windowset is found. On false, the previous
             // group stays.
@@ -841,7 +841,7 @@ namespace WeltaRia
             // Stays -1 when the dialog is cancelled. The ref arguments are then left unchanged.
             var iReturnValue = -1;
             var frmAdd = new UI.ProductSelectionForm(
-                GetWindowGroup(),
+                (AWindowGroup)GetWindowGroup(),
                 false,
                 false,
                 m_iToken,

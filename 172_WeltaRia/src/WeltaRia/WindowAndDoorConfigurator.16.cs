@@ -307,7 +307,7 @@ namespace WeltaRia
                         //this next call also calls calculates all the limitions with it again, so we need to update the world first
                         //so all the events are flushed and such.
                         WeltaRia.BusinessLogic.BusinessLogicDEC.BetweenInitialProductSelectionAndDEC(
-                            changedWindowGroup, WG, ref oLimitations, false, ref nTotalLinesAdded,
+                            changedWindowGroup, WG, out oLimitations, false, ref nTotalLinesAdded,
                             ref nTotalLinesRemoved, NomenclatureRoles.None, null, null, false);
                         bool windowGroupIsComplete = false;
 

@@ -519,7 +519,7 @@ namespace WeltaRia
 				oWG.CalcAllLimitations(true, false);
 				oWG.DrawMe();
 
-				foreach (AMullWindowGroup mwg in (ArrayList)oWG.mullWindowGroups)
+				foreach (AMullWindowGroup mwg in oWG.mullWindowGroups)
 				{
 					mwg.CommonDLL.ValidateQuestionDimensions();
 					mwg.WrappingDLL.ValidateWrappingQuestions();

@@ -416,7 +416,7 @@ namespace WeltaRia
             if (psf.ShowDialog() == true)
             {
                 Interrogator2Q.UpdateLegacyCommonStructures(windowGroupfinal, false, true);
-                Form oDecGraphic = CreateDec(null, windowGroupfinal, false, false, SpecialOrderStatus.None, false, false, false, iconAppIcon);
+                Form oDecGraphic = (Form)CreateDec(null, windowGroupfinal, false, false, SpecialOrderStatus.None, false, false, false, iconAppIcon);
                 oDecGraphic.ShowDialog();
 
                 if (oDecGraphic.DialogResult == DialogResult.OK)
@@ -519,7 +519,7 @@ namespace WeltaRia
             windowGroupfinal.LoadGrillesTruncations(false);
             Interrogator2Q.UpdateLegacyCommonStructures(windowGroupfinal, false, true);
             
-            Form oDecGraphic = CreateDec(null, windowGroupfinal, false, false, SpecialOrderStatus.None, false, false, false, iconAppIcon);
+            Form oDecGraphic = (Form)CreateDec(null, windowGroupfinal, false, false, SpecialOrderStatus.None, false, false, false, iconAppIcon);
             oDecGraphic.ShowDialog();
 
             if (oDecGraphic.DialogResult == DialogResult.OK)
@@ -748,7 +748,7 @@ namespace WeltaRia
             // GroupID.Equals(null) is true when the nullable has no value. It is read here, before
             // the loop below may assign GroupID, so the flag given to CreateDec reflects the
             // caller's argument.
-            Form oDecGraphic = CreateDec(null, oAWG, false, GroupID.Equals(null), SpecialOrderStatus.None, false, false, false, iconAppIcon);
+            Form oDecGraphic = (Form)CreateDec(null, oAWG, false, GroupID.Equals(null), SpecialOrderStatus.None, false, false, false, iconAppIcon);
             oDecGraphic.ShowDialog();
 
             if (oDecGraphic.DialogResult == DialogResult.OK)

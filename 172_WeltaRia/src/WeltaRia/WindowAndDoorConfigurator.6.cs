@@ -768,7 +768,7 @@ namespace WeltaRia
             {
                 HashCodes = sHashList.GetSerialization();
                 lom = oLIM.GetSerialization();
-                OverridePriceModsPerLine = clsNameValueVisibleList.GetSerialization(oPriceModList);
+                OverridePriceModsPerLine = clsNameValueVisibleList.GetSerialization(oPriceModList, true);
             }
             else
             {

@@ -39,7 +39,7 @@ namespace TormeVex.PerformanceData
     }
 
     /// <summary>Writes the performance records of a configurator session to the trace listeners.</summary>
-    public class AddPerformanceData
+    public partial class AddPerformanceData
     {
         public void InsertConfiguratorPerformanceRecordTimed(DateTime startTime, DateTime endTime, TimedInfoOperation operation,
             bool fromConfigurator, ConfiguratorTypes configuratorType, string identifier, Guid configuratorSessionID, bool recordBrand, int brandID)

@@ -9,6 +9,6 @@ namespace TormeVex.Quotation
         public Guid WarrantyLengthID { get; set; }
         public Guid WarrantyID { get; set; }
         public string Status { get; set; }
-        public string Payable { get; set; }
+        public bool Payable { get; set; }
     }
 }

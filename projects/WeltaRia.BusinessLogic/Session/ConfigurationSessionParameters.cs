@@ -89,8 +89,9 @@ namespace WeltaRia.BusinessLogic
         public bool AddingWindowSetStandard { get; private set; }
         public bool ReadOnly { get; private set; }
         public bool SpecialOrderUnitByDefault { get; private set; }
-        public bool ShowSpecialOrderForm { get; set; }
-        public bool DisplayWarrantyInfo { get; set; }
+        /// <summary>The configurator's special order form and warranty message for a finished line (null: none).</summary>
+        public Action<clsLineItemMaster> ShowSpecialOrderForm { get; set; }
+        public Action<clsLineItemMaster> DisplayWarrantyInfo { get; set; }
         public QuoteSpecialOrderApprovalChanges ForceQuoteSpecialOrderApproval { get; set; }
         public bool IsStepsConfigurator { get; set; }
         public bool UsingProductList { get; private set; }

@@ -15,28 +15,14 @@ namespace WeltaRia.DECGraphic
     {
         // What the configurator hands the dialogs.
         public LineItemMasterList LinesToBuild { get; set; }
-        public bool UpdateAssessmentBasedOnConfiguration { get; set; }
-        public bool IsStepsConfigurator { get; set; }
         public ProductListSelections InitialProductListSelections { get; set; }
         public bool UsingProductList { get; set; }
-        public Action<clsLineItemMaster> DisplayWarrantyInfo { get; set; }
 
         // A change to a similar product: the groups, the search results and what failed.
         public AWindowGroup ChangeProductNomenclatureWindowGroup { get; set; }
         public AWindowGroup ChangeProductOriginalWindowGroup { get; set; }
         public NomenclatureSearchResultList ChangeProductSearchResults { get; set; }
         public AWindowset ChangeProductWindowset { get; set; }
-        public LimitationList ChangeProductFailureMessages { get; set; }
         public int ChangeProductTargetBrandID { get; set; }
-
-        // What the dialogs hand back.
-        public LineItemMasterList OutputLineItemMasters { get; set; }
-        public AWindowGroup WindowGroup { get; set; }
-        public ConfiguratorReturnCode ReturnCode { get; set; }
-        public string ReturnCodeSupplement { get; set; }
-        public string Token { get; set; }
-        public int TokenID { get; set; }
-        public int NextMinorLineNumber { get; set; }
-        public QuoteSpecialOrderApprovalChanges ForceQuoteSpecialOrderApproval { get; set; }
     }
 }

@@ -67,7 +67,7 @@ namespace TormeVex
 namespace TormeVex.ABTesting
 {
     /// <summary>Tells which A/B test action codes are active (ABTestStateForDataAccess).</summary>
-    public class ABTestEvaluator
+    public partial class ABTestEvaluator
     {
     }
 }
@@ -89,12 +89,12 @@ namespace ApplicationQuery.Broker
     }
 
     /// <summary>The tree of results a context query answers.</summary>
-    public class ContextQueryResultTree
+    public partial class ContextQueryResultTree
     {
     }
 
     /// <summary>A broker that answers single-value and context queries (the configurator's data broker derives from it).</summary>
-    public abstract partial class AQueryBroker
+    public abstract partial class AQueryBroker : IQueryBroker
     {
         public abstract QueryFieldValue RequestData(SingleValueQuery request, ContextQueryResultTree contextTree);
         public abstract ContextQueryResultTree RequestData(ContextQuery request, ContextQueryResultTree contextTree);

@@ -18,9 +18,10 @@ namespace ApplicationQuery.Broker
 
     public partial class Net4Cache<T>
     {
-        /// <summary>Releases the cached results (plainest body: nothing fills the cache yet, its caching broker is missing).</summary>
+        /// <summary>Releases the cached results.</summary>
         public void Dispose()
         {
+            Clear();
         }
     }
 }

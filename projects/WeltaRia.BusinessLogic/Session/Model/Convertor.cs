@@ -43,7 +43,7 @@ namespace WeltaRia.BusinessLogic
         /// <summary>A new line in place of the shell line (its ID, number and room), with the mulled groups worked out again when asked.</summary>
         public clsLineItemMaster ConvertWGToLIMForNewLine(clsLineItemMaster shellLIM, AWindowGroup windowGroup, ConfigurationStatus status,
             clsApplicationConfiguration applicationConfiguration, bool isDealerQuoteLine, bool keepOverrideDealerPricing, bool keepOverrideCustomerPricing,
-            ConfiguratorVersionInfo versionInfo, bool showSpecialOrderForm, string specialDescription, int nextMinorLineNumber,
+            ConfiguratorVersionInfo versionInfo, Action<clsLineItemMaster> showSpecialOrderForm, string specialDescription, int nextMinorLineNumber,
             InitialConfigurationMethods configurationMethod, bool generateGroupings)
         {
             if (generateGroupings)
@@ -53,19 +53,31 @@ namespace WeltaRia.BusinessLogic
             clsLineItemMaster line = ConvertWGToLIM(shellLIM, windowGroup, status, versionInfo, specialDescription, nextMinorLineNumber,
                 configurationMethod, keepOverrideDealerPricing, keepOverrideCustomerPricing);
             line.IsDealerQuoteLine = isDealerQuoteLine;
+            ShowSpecialOrderForm(line, showSpecialOrderForm);
             return line;
         }
 
         /// <summary>The edited line made again from its group: its items keep their numbers, and overridden prices when asked.</summary>
         public clsLineItemMaster ConvertWGToLIMForEditLine(clsLineItemMaster oldLIM, AWindowGroup windowGroup, ConfigurationStatus status,
             clsApplicationConfiguration applicationConfiguration, bool keepOverrideDealerPricing, bool keepOverrideCustomerPricing,
-            ConfiguratorVersionInfo versionInfo, bool showSpecialOrderForm, string specialDescription, int nextMinorLineNumber,
-            InitialConfigurationMethods configurationMethod, bool displayWarrantyInfo)
+            ConfiguratorVersionInfo versionInfo, Action<clsLineItemMaster> showSpecialOrderForm, string specialDescription, int nextMinorLineNumber,
+            InitialConfigurationMethods configurationMethod, Action<clsLineItemMaster> displayWarrantyInfo)
         {
             clsLineItemMaster line = ConvertWGToLIM(oldLIM, windowGroup, status, versionInfo, specialDescription, nextMinorLineNumber,
                 configurationMethod, keepOverrideDealerPricing, keepOverrideCustomerPricing);
             line.IsDealerQuoteLine = oldLIM.IsDealerQuoteLine;
+            ShowSpecialOrderForm(line, showSpecialOrderForm);
+            displayWarrantyInfo?.Invoke(line);
             return line;
+        }
+
+        /// <summary>The configurator's special order form (null: none) is shown for a line that holds a special order unit.</summary>
+        private static void ShowSpecialOrderForm(clsLineItemMaster line, Action<clsLineItemMaster> showSpecialOrderForm)
+        {
+            if (showSpecialOrderForm != null && line.LineItems.Exists(item => item.SpecialOrderUnit))
+            {
+                showSpecialOrderForm(line);
+            }
         }
 
         /// <summary>
@@ -186,7 +198,7 @@ namespace WeltaRia.BusinessLogic
                 item.ProductCode = common.ProductCode ?? string.Empty;
                 item.CategoryCode = common.CategoryCode;
                 item.SpecialOrderUnit = common.CustomProcess;
-                item.DealerPrice = common.PricingModifiers.Sum(m => m.Value);
+                item.DealerPrice = common.PricingModifiers.Cast<TormeVex.NameValue.clsNameValueVisible>().Sum(m => (float)m.ValueD);
             }
             return item;
         }

@@ -1,6 +1,6 @@
 namespace WeltaRia.Data
 {
-    /// <summary>A mapping of one window set to another.</summary>
+    /// <summary>A mapping of one window set to another (in the model, as the PK library's transformation hook takes it; namespace kept).</summary>
     public class TransformationMapping
     {
 
