@@ -1,12 +1,15 @@
 // Stand-in for 178's DXF file creator (178_TalsaVel/src/AlveVioRenderDXFFileCreator.cs stays out of
 // the build: the DXF writer it and AlveVioRenderDXF build on, RenderDXF.DrawPrimesDXF and the
-// DrawDXF.Autocad namespace, and its LayerTag are in no part). It has the one member the
-// programming points call and writes the drawing's lines, arcs and texts, each on its layer, as a
+// DrawDXF.Autocad namespace, are in no part). It has the members the programming points and 078's
+// quote toolstrip call and writes the drawing's lines, arcs and texts, each on its layer, as a
 // plain DXF entities section; the layer filter and the border are not applied.
 using System.Collections;
+using System.Collections.Generic;
 using System.Globalization;
 using System.IO;
 using System.Windows.Forms;
+using TormeVex.Quotation;
+using ZALDETIA.Controls.RenderControl;
 using ZALDETIA.Controls.RenderControl.Primes;
 
 namespace TalsaVel
@@ -18,20 +21,40 @@ namespace TalsaVel
             string fileName;
             Stream fileStream;
             if (AlveVioExportCADHelper.OpenSaveFileDialog(out fileName, out fileStream, true, CADExportFileType.DXF) == DialogResult.OK)
+                WriteDXF(primeContainers, fileStream);
+        }
+
+        /// <summary>
+        /// One file for each line with a drawing, named after the chosen file plus the line's
+        /// number ("quote.dxf" and line 3 give "quote3.dxf" beside it); an empty name writes none.
+        /// </summary>
+        public static void CreateDXFFiles(clsQuotation quote, List<clsLineItemMaster> lineItemMasters, bool useBorder, string fileName)
+        {
+            if (string.IsNullOrEmpty(fileName))
+                return;
+            foreach (clsLineItemMaster lineItemMaster in lineItemMasters)
             {
-                using (StreamWriter writer = new StreamWriter(fileStream))
+                ArrayList primes = new PrimeConverter().ConvertStreamToPrimes(lineItemMaster.SerializedDrawingPrimes);
+                if (primes != null)
+                    WriteDXF(new PrimeContainerList(primes), File.Create(Path.Combine(Path.GetDirectoryName(fileName),
+                        Path.GetFileNameWithoutExtension(fileName) + lineItemMaster.Number + Path.GetExtension(fileName))));
+            }
+        }
+
+        private static void WriteDXF(PrimeContainerList primeContainers, Stream fileStream)
+        {
+            using (StreamWriter writer = new StreamWriter(fileStream))
+            {
+                Pair(writer, 0, "SECTION");
+                Pair(writer, 2, "ENTITIES");
+                foreach (PrimeContainer container in primeContainers)
                 {
-                    Pair(writer, 0, "SECTION");
-                    Pair(writer, 2, "ENTITIES");
-                    foreach (PrimeContainer container in primeContainers)
-                    {
-                        WritePrimes(writer, container.oPrimes, "0");
-                        foreach (LayerContainer layer in container.oLayers)
-                            WritePrimes(writer, layer.oPrimes, layer.sLayerName);
-                    }
-                    Pair(writer, 0, "ENDSEC");
-                    Pair(writer, 0, "EOF");
+                    WritePrimes(writer, container.oPrimes, "0");
+                    foreach (LayerContainer layer in container.oLayers)
+                        WritePrimes(writer, layer.oPrimes, layer.sLayerName);
                 }
+                Pair(writer, 0, "ENDSEC");
+                Pair(writer, 0, "EOF");
             }
         }
 

@@ -40,7 +40,7 @@ namespace TorraTo.MasterControlQuoteToolstrip
             ToolStripSplitButton cadExportButton = new ToolStripSplitButton();
             cadExportButton.Name = "CAD";
             cadExportButton.Text = Resource.CAD;
-            cadExportButton.Image = Resources.tsbtnCAD_Image;
+            cadExportButton.Image = Properties.Resources.tsbtnCAD_Image;
             cadExportButton.TextImageRelation = TextImageRelation.ImageAboveText;
             ToolStripMenuItem tsmiDXFExport = new ToolStripMenuItem();
             tsmiDXFExport.Name = "CustomDXF";
@@ -157,7 +157,7 @@ namespace TorraTo.MasterControlQuoteToolstrip
             string fileName = string.Empty;
             Stream oStream = null;
 
-            if (AlveVioExportCADHelper.OpenSaveFileDialog(ref fileName, ref oStream, false, CADExportFileType.DXF) == DialogResult.OK)
+            if (AlveVioExportCADHelper.OpenSaveFileDialog(out fileName, out oStream, false, CADExportFileType.DXF) == DialogResult.OK)
             {
                 // The quote and lines come from the CustomToolstripEvent data, not from the ones
                 // passed with the update event.
@@ -183,7 +183,7 @@ namespace TorraTo.MasterControlQuoteToolstrip
                 reportName = config.ReportWithBorderName;
             }
 
-            if (AlveVioExportCADHelper.OpenSaveFileDialog(ref fileName, ref oStream, false, CADExportFileType.StudioPDF) == DialogResult.OK)
+            if (AlveVioExportCADHelper.OpenSaveFileDialog(out fileName, out oStream, false, CADExportFileType.StudioPDF) == DialogResult.OK)
             {
                 // The selected lines list is handed over as the same reference, so changes made to
                 // it by the UI while the worker runs are seen by the worker. Order of items: file
