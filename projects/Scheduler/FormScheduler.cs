@@ -69,6 +69,13 @@ namespace ZALDETIA.SchedulerNET
                 module.SearchWorkOrders();
                 return null;
             });
+            AddScreen("Shipping", "Trailers", () =>
+            {
+                m_oAppObject.User.ParentBranchDefault = m_oDataAccess.GetUserParentBranchDefault(m_oAppObject.User.UserID);
+                TrailerControl control = new TrailerControl();
+                control.Initialize(m_oAppObject, m_oDataAccess);
+                return control;
+            });
             AddScreen("Shipping", "Drop ETA", () => { DropETAControl control = new DropETAControl(); control.Initialize(m_oAppObject, m_oDataAccess, Icon); return control; });
             AddScreen("Reports", "Status Report", () => new FormStatusReport(m_oDataAccess, m_oAppObject.User));
         }

@@ -4,7 +4,7 @@ namespace TormeVex.Scheduling
 {
     /// <summary>A trailer a shipment is loaded on: its weight and area capacity, size and
     /// registration. Serialized as one "truck" element of simple properties.</summary>
-    public class Truck : BaseSerialization
+    public partial class Truck : BaseSerialization
     {
         public int ID { get; set; }
         public string Name { get; set; } = string.Empty;
