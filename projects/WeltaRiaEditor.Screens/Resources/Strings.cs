@@ -27,6 +27,7 @@ namespace WeltaRiaEditor
         internal static string Clients { get { return Get("Clients"); } }
         internal static string DisplayNameRequired { get { return Get("DisplayNameRequired"); } }
         internal static string DoYouWantToSave { get { return Get("DoYouWantToSave"); } }
+        internal static string DoYouWantToSaveYourChanges { get { return Get("DoYouWantToSaveYourChanges"); } }
         internal static string EnterNumberForBarThicknessField { get { return Get("EnterNumberForBarThicknessField"); } }
         internal static string EnterNumberForExteriorGrilleOffestField { get { return Get("EnterNumberForExteriorGrilleOffestField"); } }
         internal static string EnterNumberForInteriorGrilleOffestField { get { return Get("EnterNumberForInteriorGrilleOffestField"); } }
@@ -44,6 +45,7 @@ namespace WeltaRiaEditor
         internal static string OneOfTheDropDownControlsHasAnInvalidSelection { get { return Get("OneOfTheDropDownControlsHasAnInvalidSelection"); } }
         internal static string SaveSucceeded { get { return Get("SaveSucceeded"); } }
         internal static string StringValueIsTooLong { get { return Get("StringValueIsTooLong"); } }
+        internal static string SuccessfullySaved { get { return Get("SuccessfullySaved"); } }
         internal static string TheNameIsRequired { get { return Get("TheNameIsRequired"); } }
         internal static string TheNameIsTooLong { get { return Get("TheNameIsTooLong"); } }
         internal static string ThisFieldIsRequired { get { return Get("ThisFieldIsRequired"); } }

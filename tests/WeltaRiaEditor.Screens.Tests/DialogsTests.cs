@@ -1,0 +1,81 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+using WeltaRia;
+using Xunit;
+
+namespace WeltaRiaEditor.Screens.Tests
+{
+    public class DialogsTests
+    {
+        // Runs the given steps on each form of type T as it opens (a modal dialog of the screen under test).
+        private static Timer WhenOpen<T>(Action<T> steps) where T : Form
+        {
+            var seen = new HashSet<Form>();
+            var timer = new Timer { Interval = 50 };
+            timer.Tick += (s, e) =>
+            {
+                foreach (var form in Application.OpenForms.OfType<T>().Where(f => f.Visible && seen.Add(f)).ToList())
+                    steps(form);
+            };
+            timer.Start();
+            return timer;
+        }
+
+        private static Control FieldOf(Form form, string name) =>
+            (Control)form.GetType().GetField(name, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(form);
+
+        [Fact]
+        public void MullListAddsAMullValueThroughTheDataAccess()
+        {
+            var dataAccess = new ScreensOpenTests.MemoryDataAccess();
+            var timer = WhenOpen<frmMullValues>(dialog =>
+            {
+                FieldOf(dialog, "txtDisplayName").Text = "Narrow";
+                FieldOf(dialog, "txtValue").Text = "1.5";
+                FieldOf(dialog, "txtOrder").Text = "2";
+                ((ComboBox)FieldOf(dialog, "cboOrientation")).SelectedItem = MullOrientations.Horizontal;
+                ((Button)FieldOf(dialog, "butSave")).PerformClick();
+            });
+            using (var list = new frmMullList(7, ScreensOpenTests.Editor(dataAccess)))
+            {
+                list.Show();
+                ((Button)list.Controls.Find("butAddMull", true)[0]).PerformClick();
+            }
+            timer.Stop();
+            var saved = (MullValues)dataAccess.Calls.Single(c => c.MethodName == "SaveMullValue").Args[0];
+            Assert.Equal(new object[] { Guid.Empty, "Narrow", 1.5f, 2, MullOrientations.Horizontal, true }, new object[] { saved.ID, saved.DisplayName, saved.MullValue, saved.MullOrder, saved.MullOrientation, saved.Visible });
+        }
+
+        [Fact]
+        public void MullValueRefusesANonNumericValueAndSavesAnEditedOneUnderItsID()
+        {
+            var id = Guid.NewGuid();
+            var dataAccess = new ScreensOpenTests.MemoryDataAccess();
+            dataAccess.Answers["GetMullValues"] = new List<MullValues> { new MullValues { ID = id, DisplayName = "Wide", BackendName = "W", MullValue = 3, MullOrder = 1, MullType = MullTypes.FieldMull, HelpImageLocation = "", HelpImageDescription = "" } };
+            var refused = new List<string>();
+            var boxes = WhenOpen<Form>(box =>
+            {
+                if (box.GetType().Namespace != "System.Windows.Forms") return;
+                refused.Add(box.Text);
+                box.Close();
+            });
+            using (var dialog = new frmMullValues(7, ScreensOpenTests.Editor(dataAccess), id))
+            {
+                dialog.Show();
+                Assert.Equal("3", FieldOf(dialog, "txtValue").Text);
+                FieldOf(dialog, "txtValue").Text = "three";
+                ((Button)FieldOf(dialog, "butSave")).PerformClick();
+                Assert.Single(refused);
+                Assert.DoesNotContain(dataAccess.Calls, c => c.MethodName == "SaveMullValue");
+                FieldOf(dialog, "txtValue").Text = "3.25";
+                ((Button)FieldOf(dialog, "butSave")).PerformClick();
+                Assert.Equal(DialogResult.OK, dialog.DialogResult);
+            }
+            boxes.Stop();
+            var saved = (MullValues)dataAccess.Calls.Single(c => c.MethodName == "SaveMullValue").Args[0];
+            Assert.Equal(new object[] { id, "Wide", "W", 3.25f, MullTypes.FieldMull }, new object[] { saved.ID, saved.DisplayName, saved.BackendName, saved.MullValue, saved.MullType });
+        }
+    }
+}
