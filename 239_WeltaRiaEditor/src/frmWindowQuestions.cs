@@ -494,7 +494,7 @@ namespace WeltaRiaEditor
 			if(lstQuestions.SelectedItems!=null&& lstQuestions.SelectedItems.Count == 1)
 			{
 				Question Q = (Question)lstQuestions.SelectedItems[0].Tag;
-				frmQuestions F =new frmQuestions(Q, iWindowID, m_AO);
+				frmAnswers F = new frmAnswers(iWindowID, Q.QuestionID, new Answer(), m_AO);
 				F.ShowDialog(this);
 				Initialize();
 			}
@@ -504,7 +504,7 @@ namespace WeltaRiaEditor
 		{
 			CheckDirty();
 			Question Q = new Question();
-			frmQuestions F = new frmQuestions(Q, iWindowID, m_AO);
+			frmAnswers F = new frmAnswers(iWindowID, Q.QuestionID, new Answer(), m_AO);
 			F.ShowDialog(this);
 			Initialize();
 		}
