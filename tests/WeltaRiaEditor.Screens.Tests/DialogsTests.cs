@@ -77,5 +77,30 @@ namespace WeltaRiaEditor.Screens.Tests
             var saved = (MullValues)dataAccess.Calls.Single(c => c.MethodName == "SaveMullValue").Args[0];
             Assert.Equal(new object[] { id, "Wide", "W", 3.25f, MullTypes.FieldMull }, new object[] { saved.ID, saved.DisplayName, saved.BackendName, saved.MullValue, saved.MullType });
         }
+
+        [Fact]
+        public void WindowSetMullsAddsAMullOptionThroughTheDataAccess()
+        {
+            var dataAccess = new ScreensOpenTests.MemoryDataAccess();
+            dataAccess.Answers["AddEditMullOption"] = 12;
+            ExtensibleMull added = null;
+            var timer = WhenOpen<frmMulls>(dialog =>
+            {
+                added = dialog.Mull;
+                FieldOf(dialog, "txtDisplayName").Text = "Center";
+                ((ComboBox)FieldOf(dialog, "cboOrientation")).SelectedItem = MullOrientations.Vertical;
+                ((Button)FieldOf(dialog, "butSave")).PerformClick();
+            });
+            using (var mulls = new frmWindowSetMulls(7, ScreensOpenTests.Editor(dataAccess)))
+            {
+                mulls.Show();
+                ((Button)mulls.Controls.Find("butAddMull", true)[0]).PerformClick();
+            }
+            timer.Stop();
+            Assert.Equal(new object[] { 0, true, "Center", "", MullOrientations.Vertical, "", "" }, dataAccess.Calls.Single(c => c.MethodName == "AddEditMullOption").Args);
+            Assert.Equal(12, added.MullID);
+            // The window set's lists are read again once the dialog closes.
+            Assert.Equal(2, dataAccess.Calls.Count(c => c.MethodName == "GetAllMullOptions"));
+        }
     }
 }
