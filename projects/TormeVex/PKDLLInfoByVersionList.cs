@@ -12,7 +12,7 @@ namespace TormeVex
     /// The PK DLLs of a PK version, indexed as they are added by base name and kind: the key is the
     /// base DLL name, a colon and the kind's number, lower-cased ("acme.w12.dll:3").
     /// </summary>
-    public class PKDLLInfoByVersionList : Collection<PKDLLInfoByVersion>
+    public partial class PKDLLInfoByVersionList : Collection<PKDLLInfoByVersion>
     {
         private readonly Dictionary<string, PKDLLInfoByVersion> m_dctByBaseNameAndType = new Dictionary<string, PKDLLInfoByVersion>();
 

@@ -250,8 +250,8 @@ namespace WeltaRia
 
         public Mull LeftMull { get { return LeftMulls.Count > 0 ? LeftMulls[0] : null; } set { SetMull(LeftMulls, value); } }
         public Mull RightMull { get { return RightMulls.Count > 0 ? RightMulls[0] : null; } set { SetMull(RightMulls, value); } }
-        public Mull TopMull { get { return TopMulls.Count > 0 ? TopMulls[0] : null; } }
-        public Mull BottomMull { get { return BottomMulls.Count > 0 ? BottomMulls[0] : null; } }
+        public Mull TopMull { get { return TopMulls.Count > 0 ? TopMulls[0] : null; } set { if (TopMulls.Count > 0) TopMulls[0] = value; else TopMulls.Insert(0, value); } }
+        public Mull BottomMull { get { return BottomMulls.Count > 0 ? BottomMulls[0] : null; } set { if (BottomMulls.Count > 0) BottomMulls[0] = value; else BottomMulls.Insert(0, value); } }
 
         // The units mulled to each side: those across the side's mulls.
         public WindowList GetWindowsMulledToLeft()

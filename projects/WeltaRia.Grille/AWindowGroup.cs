@@ -16,7 +16,7 @@ namespace WeltaRia
 
         public WindowsetList WindowSets { get; } = new WindowsetList();
 
-        public List<AMullWindowGroup> mullWindowGroups { get; } = new List<AMullWindowGroup>();
+        public List<AMullWindowGroup> mullWindowGroups { get; set; } = new List<AMullWindowGroup>();
 
         public DimensionList Dimensions { get; set; } = new DimensionList();
 

@@ -11,6 +11,6 @@ namespace WeltaRia.Data
         ManufacturerMeasurementTypes UserMeasurementType { get; }
 
         /// <summary>The folder of the configurator's images, relative to the program's, which image names are appended to.</summary>
-        string ConfiguratorImagesRelativePath { get; }
+        string ConfiguratorImagesRelativePath { get; set; }
     }
 }

@@ -8,6 +8,7 @@ namespace WeltaRia
         public Mull this[Guid MullID]
         {
             get { return Find(m => m.MullID == MullID); }
+            set { int i = FindIndex(m => m.MullID == MullID); if (i < 0) Add(value); else this[i] = value; }
         }
     }
 }

@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>The use records from which a limited PK cache chooses what to preload.</summary>
-    public class PKCacheMRUInformation
+    public partial class PKCacheMRUInformation
     {
         public PKCacheMRUInformation()
         {

@@ -8,7 +8,7 @@ namespace WeltaRia
     /// wrapping, window set and parametric assemblies by base DLL name; and the single common,
     /// library, grille engine and window group assemblies.
     /// </summary>
-    public class PKCachedData
+    public partial class PKCachedData
     {
         public PKCachedData()
         {

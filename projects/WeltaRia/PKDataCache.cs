@@ -9,7 +9,7 @@ namespace WeltaRia
     /// windows, grille applications, grille patterns and PK library classes kept across brands,
     /// each list limited to its most recently used entries (a limit of 0: no limit).
     /// </summary>
-    public class PKDataCache
+    public partial class PKDataCache
     {
         public PKDataCache(PKCacheLogLevels LogLevels)
         {

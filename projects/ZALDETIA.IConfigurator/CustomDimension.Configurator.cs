@@ -5,5 +5,8 @@ namespace WeltaRia
         /// <summary>The dimension's backend and display names.</summary>
         public string BackendName { get; set; }
         public string DisplayName { get; set; }
+
+        /// <summary>The dimension's answers the test harness offers.</summary>
+        public System.Collections.Generic.List<CustomDimensionAsnswer> Answers { get; set; }
     }
 }

@@ -16,7 +16,7 @@ namespace WeltaRia.BusinessLogic
             User = user;
         }
 
-        public string AppPath { get; private set; }
+        public string AppPath { get; set; }
         public ParadigmPlusAppConfig AppConfig { get; set; }
         public clsUser User { get; set; }
         public Guid ConfiguratorSessionID { get; set; }
