@@ -3,7 +3,7 @@ using System;
 namespace TormeVex
 {
     /// <summary>What a nomenclature PK test of a line produced.</summary>
-    public class NomenclaturePKTestResultData
+    public partial class NomenclaturePKTestResultData
     {
         public List<string> Questions { get; set; } = new List<string>();
         public List<string> NomenclatureAnswers { get; set; } = new List<string>();

@@ -13,16 +13,6 @@ namespace TormeVex
             }
         }
 
-        /// <summary>Loads the entries of a list's XML serialization, in place of those held when ClearFirst.</summary>
-        public void LoadSerialization(string xml, bool ClearFirst)
-        {
-            if (ClearFirst)
-            {
-                Clear();
-            }
-            LoadSerialization(xml);
-        }
-
         /// <summary>
         /// Adds the entries of a brand's PK_DLLList file: the count, then each entry's kind, ID,
         /// brand ID, base and versioned DLL names and PK version.

@@ -14,6 +14,8 @@ namespace WeltaRia.Data
         DBSchemaVersions CurrentSchemaVersion { get; }
         bool IsNomenclatureBrand { get; }
         IDictionary<string, clsProductGroup> ProductGroupsByName { get; }
+        Hashtable ProductGroups { get; }
+        Guid AddEDIWindowset(Guid ID, string Desc, string Serialization, int WSID, string EDICode, string IntegrationDBConnectionString, string CustomerItemNumber, Guid ConfiguratorVersion);
 
         void ApplyPreferences(object windowOrWindowGroup, ref int WindowPrefsUsed);
         LimitationValueList GetLimitationValues(int SeriesID, ProductTypes PType, WindowTypes Shape, ProductTypes BasePType, ProductConfigurations PConf, bool InternalUser);

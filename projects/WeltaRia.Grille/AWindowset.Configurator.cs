@@ -94,5 +94,24 @@ namespace WeltaRia
             foreach (AWindow window in Windows)
                 window.Grillepattern?.ApplyLayout();
         }
+
+        /// <summary>
+        /// The window of that ID takes the width of the call size answered (its dimension is
+        /// answered by the caller); nothing in the tree shows what the three flags change, so they
+        /// are not read.
+        /// </summary>
+        public virtual void SetWindowWidth(Guid windowID, Answer widthAnswer, bool flag1, bool flag2, bool flag3, AnsweredBy answeredBy)
+        {
+            AWindow window = Windows.Cast<AWindow>().FirstOrDefault(w => w.ID == windowID);
+            if (window != null && widthAnswer != null)
+            {
+                window.Width = widthAnswer.FloatValue;
+            }
+        }
+
+        /// <summary>The test data a PK's window set sets for a unit test; the generic window set has none.</summary>
+        public virtual void SetTestData()
+        {
+        }
     }
 }

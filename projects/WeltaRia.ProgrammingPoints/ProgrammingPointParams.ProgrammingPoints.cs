@@ -67,7 +67,7 @@ namespace WeltaRia.ProgrammingPoints
     }
 
     /// <summary>The product groups the configurator offers for the quote's client.</summary>
-    public class CustomConfiguratorProductGroupsSettings : BaseQuoteProgrammingPointParams
+    public partial class CustomConfiguratorProductGroupsSettings : BaseQuoteProgrammingPointParams
     {
         public CustomConfiguratorProductGroupsSettings(clsApplicationObject appObject, clsQuotation quote) : base(appObject, quote) { }
 

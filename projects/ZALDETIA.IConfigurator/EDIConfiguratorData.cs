@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>The EDI data a new line item master is made from.</summary>
-    public class EDIConfiguratorData
+    public partial class EDIConfiguratorData
     {
         public string GetSerialization()
         {

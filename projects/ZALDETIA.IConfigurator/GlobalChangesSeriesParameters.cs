@@ -3,7 +3,7 @@ using TormeVex.Quotation;
 namespace WeltaRia
 {
     /// <summary>A change applied to the lines of a series (or one window set) of a line item master, and its results.</summary>
-    public class GlobalChangesSeriesParameters
+    public partial class GlobalChangesSeriesParameters
     {
         public clsLineItemMaster LIM { get; set; }
         public string Change { get; set; }

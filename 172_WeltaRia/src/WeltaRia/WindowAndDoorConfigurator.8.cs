@@ -177,7 +177,7 @@ namespace WeltaRia
         private ArrayList GetPrimeContainers(AWindowGroup oWG, int DrawSection)
         {
             DrawingSection handle = null;
-            var drawingSections = oWG.GetAvailableDrawings();
+            var drawingSections = (oWG as WindowGroup)?.GetAvailableDrawings();
 
             if (drawingSections != null)
             {

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 namespace TormeVex.Preferences
 {
-    public class QuotingPreferences
+    public partial class QuotingPreferences
     {
         /// <summary>
         /// The configurator preferences in the form of the other side (toServer: as the server

@@ -20,7 +20,7 @@ namespace WeltaRia
     }
 
     /// <summary>The series a global series change looks in.</summary>
-    public class SeriesList : List<Series>
+    public partial class SeriesList : List<Series>
     {
     }
 

@@ -4,7 +4,7 @@ using TormeVex;
 namespace WeltaRia.BusinessLogic
 {
     /// <summary>The layout questions' business logic of a configurator (how many wide, high...).</summary>
-    public class BusinessLogicLayoutQuestions
+    public partial class BusinessLogicLayoutQuestions
     {
         public BusinessLogicLayoutQuestions(ConfiguratorAppObject appObject, bool skipDBFieldUpdateCheck)
         {

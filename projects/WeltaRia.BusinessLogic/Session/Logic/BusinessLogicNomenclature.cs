@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace WeltaRia.BusinessLogic
 {
     /// <summary>The names a configured unit takes from its assessment.</summary>
-    public static class BusinessLogicNomenclature
+    public static partial class BusinessLogicNomenclature
     {
         /// <summary>
         /// Flags the questions whose answers match the assessment's. Nothing in the tree shows what a

@@ -4,7 +4,7 @@ using WeltaRia.Data;
 namespace WeltaRia.BusinessLogic
 {
     /// <summary>The product lists a configuration may start from: a list's tiles, each leading to its window sets.</summary>
-    public static class BusinessLogicProductLists
+    public static partial class BusinessLogicProductLists
     {
         /// <summary>
         /// The selections of the chosen tile, read from its brand's product lists; null when the

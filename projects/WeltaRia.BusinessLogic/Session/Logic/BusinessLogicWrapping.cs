@@ -4,7 +4,7 @@ namespace WeltaRia.BusinessLogic
     /// The wrapping questions' business logic of a configurator: the session hands it on to the
     /// Q&amp;A logic that applies a wrapping answer.
     /// </summary>
-    public class BusinessLogicWrapping
+    public partial class BusinessLogicWrapping
     {
         public BusinessLogicWrapping(ConfiguratorAppObject appObject, bool skipDBFieldUpdateCheck)
         {

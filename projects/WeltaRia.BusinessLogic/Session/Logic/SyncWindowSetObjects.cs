@@ -5,7 +5,7 @@ namespace WeltaRia.BusinessLogic
     /// a cloned or copied unit): its layout questions, its dimensions (the call width and height
     /// only when they may be synced) and, window by window, the questions both hold.
     /// </summary>
-    public static class SyncWindowSetObjects
+    public static partial class SyncWindowSetObjects
     {
         /// <summary>Whether every window set of the group has a call width (the dimension of that name) to sync by.</summary>
         public static bool CanSyncByCallWidth(AWindowGroup windowGroup, string customDimensionNameWidth, bool forSeriesChange)

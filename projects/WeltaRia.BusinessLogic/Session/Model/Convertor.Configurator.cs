@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Xml.Linq;
 using TormeVex;
 using TormeVex.Quotation;
@@ -62,6 +63,61 @@ namespace WeltaRia.BusinessLogic
             {
                 return first + second;
             }
+        }
+
+        /// <summary>
+        /// The line already in the quote made again from its group, as an edited line is: its items
+        /// keep their numbers and, when asked, overridden prices; the assessment it was configured
+        /// from is kept with it unless the group is the assessment.
+        /// </summary>
+        public clsLineItemMaster ConvertWGToLIMForExistingLine(clsLineItemMaster oldLIM, AWindowGroup windowGroup, bool priceLockingFlag, bool generateGroupings,
+            bool syncSpecialOrderBOM, bool generateSpecialBOM, bool copyLM, bool combinedUpdateAndChangeForAlternate, bool generateBOMForClientMachine,
+            ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration applicationConfiguration, bool keepOverrideDealerPricing, bool keepOverrideCustomerPricing,
+            ConfiguratorVersionInfo versionInfo, string specialDescription, int nextMinorLineNumber, InitialConfigurationMethods configurationMethod,
+            bool keepLineNumbersOnCopy, MultiBrandDataAccess allDataAccess, bool forBOMGeneration, AWindowGroup assessment, bool primaryWindowGroupIsAssessment,
+            bool updateAssessmentBasedOnConfiguration, NumericDisplayParameters numericDisplayParameters)
+        {
+            clsLineItemMaster line = ConvertWGToLIM(oldLIM, windowGroup, ConfigurationStatus.Configured, versionInfo, specialDescription, nextMinorLineNumber,
+                configurationMethod, keepOverrideDealerPricing, keepOverrideCustomerPricing);
+            line.IsDealerQuoteLine = oldLIM.IsDealerQuoteLine;
+            if (assessment != null && !primaryWindowGroupIsAssessment)
+            {
+                SaveAssessmentToConfiguredLine(line, assessment, versionInfo, windowGroup, updateAssessmentBasedOnConfiguration);
+            }
+            return line;
+        }
+
+        /// <summary>Each unit of the group generates its bill of materials; the group's bill of materials, unit by unit.</summary>
+        public string GenerateBOMXml(AWindowGroup windowGroup)
+        {
+            foreach (AMullWindowGroup group in windowGroup.mullWindowGroups)
+            {
+                group.GenerateBOM();
+            }
+            return BusinessLogicDEC.GetMultiBOMXML(windowGroup);
+        }
+
+        /// <summary>
+        /// The line's item descriptions generated again by their units (in the language now set),
+        /// each item taking its unit's, and the line's description from them; false when an item
+        /// has no unit in the group.
+        /// </summary>
+        public bool TranslateLineDescriptions(clsLineItemMaster lineItemMaster, AWindowGroup windowGroup)
+        {
+            foreach (clsLineItem item in lineItemMaster.LineItems)
+            {
+                AMullWindowGroup group = windowGroup.mullWindowGroups.Find(m => m.ID == item.LineItemID);
+                if (group == null || group.CommonDLL == null)
+                {
+                    return false;
+                }
+                group.CommonDLL.GenerateDescriptions();
+                item.Description = group.CommonDLL.ShortDescription ?? string.Empty;
+            }
+            lineItemMaster.Description = string.IsNullOrEmpty(windowGroup.ShortDescription)
+                ? string.Join(", ", lineItemMaster.LineItems.Select(i => i.Description).Where(d => !string.IsNullOrEmpty(d)))
+                : windowGroup.ShortDescription;
+            return true;
         }
     }
 }
