@@ -89,7 +89,7 @@ namespace ApplicationQuery.Broker
     }
 
     /// <summary>The tree of results a context query answers.</summary>
-    public class ContextQueryResultTree
+    public partial class ContextQueryResultTree
     {
     }
 

@@ -43,7 +43,7 @@ namespace WeltaRia.BusinessLogic
                         foreach (Question question in group.Questions.ToList())
                         {
                             List<Answer> answers = question.GetVisibleAnswers();
-                            if (question.Visible && question.AnsweredBy == AnsweredBy.UnAnswered && question.CurrentAnswer == null && answers.Count > 0)
+                            if (question.Visible && question.CurrentAnswer == null && string.IsNullOrEmpty(question.CurrentStringValue) && answers.Count > 0)
                             {
                                 window.TrackQuestionChange(question, answers[0].BackendName, AnsweredBy.Default);
                             }
