@@ -28,7 +28,7 @@ Public Class RectanglePatternTests
 
         Public ReadOnly Property BackendMeasurementType As TormeVex.ManufacturerMeasurementTypes = TormeVex.ManufacturerMeasurementTypes.Imperial Implements WeltaRia.Data.IDataAccess.BackendMeasurementType
         Public ReadOnly Property UserMeasurementType As TormeVex.ManufacturerMeasurementTypes = TormeVex.ManufacturerMeasurementTypes.Imperial Implements WeltaRia.Data.IDataAccess.UserMeasurementType
-        Public ReadOnly Property ConfiguratorImagesRelativePath As String = "" Implements WeltaRia.Data.IDataAccess.ConfiguratorImagesRelativePath
+        Public Property ConfiguratorImagesRelativePath As String = "" Implements WeltaRia.Data.IDataAccess.ConfiguratorImagesRelativePath
 
         Public Function GetPKLibrary(ByVal ID As Integer, ByVal ClassName As String) As Object Implements WeltaRia.Data.IDataAccess.GetPKLibrary
             Return Nothing

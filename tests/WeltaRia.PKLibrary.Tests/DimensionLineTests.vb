@@ -106,7 +106,7 @@ Public Class DimensionLineTests
 
         Public ReadOnly Property BackendMeasurementType As TormeVex.ManufacturerMeasurementTypes = TormeVex.ManufacturerMeasurementTypes.Imperial Implements WeltaRia.Data.IDataAccess.BackendMeasurementType
         Public ReadOnly Property UserMeasurementType As TormeVex.ManufacturerMeasurementTypes = TormeVex.ManufacturerMeasurementTypes.Imperial Implements WeltaRia.Data.IDataAccess.UserMeasurementType
-        Public ReadOnly Property ConfiguratorImagesRelativePath As String = "" Implements WeltaRia.Data.IDataAccess.ConfiguratorImagesRelativePath
+        Public Property ConfiguratorImagesRelativePath As String = "" Implements WeltaRia.Data.IDataAccess.ConfiguratorImagesRelativePath
         Public Property DebugMode As Boolean Implements WeltaRia.Data.IDataAccess.DebugMode
         Public Property CreatingPKCache As Boolean Implements WeltaRia.Data.IDataAccess.CreatingPKCache
         Public ReadOnly Property CurrentBrandID As Integer Implements WeltaRia.Data.IDataAccess.CurrentBrandID

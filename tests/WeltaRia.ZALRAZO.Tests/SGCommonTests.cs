@@ -25,7 +25,7 @@ namespace WeltaRia.ZALRAZO.Tests
             public int CurrentBrandID { get { return 0; } }
             public TormeVex.ManufacturerMeasurementTypes BackendMeasurementType { get { return TormeVex.ManufacturerMeasurementTypes.Imperial; } }
             public TormeVex.ManufacturerMeasurementTypes UserMeasurementType { get { return TormeVex.ManufacturerMeasurementTypes.Imperial; } }
-            public string ConfiguratorImagesRelativePath { get { return ""; } set { } }
+            public string ConfiguratorImagesRelativePath { get; set; } = "";
             public Hashtable ProductGroups { get { return new Hashtable(); } }
             public string ConnectionString { get { return ""; } }
             public TormeVex.Preferences.clsPreferencesList GetPreferences(System.Collections.Generic.List<int> Brands) { return new TormeVex.Preferences.clsPreferencesList(); }
