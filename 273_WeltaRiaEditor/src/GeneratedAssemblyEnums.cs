@@ -418,6 +418,8 @@ namespace WeltaRiaEditor
         Cell,
         Code,
         NonRestConfigurationOption,
+        Text = FreeText,
+        List = MultiChoiceText,
     }
     
     public enum QuickCodeTypes {
@@ -590,6 +592,7 @@ namespace WeltaRiaEditor
         Subunit,
         ParametricParameter = ParametricParameterValue,
         Question = SimpleRuleQuestion,
+        DrawingParam = DrawingParameter,
     }
     
     public enum RuleLookupQuestionSource {
@@ -620,6 +623,7 @@ namespace WeltaRiaEditor
         // 278, 271, 239: members of another version
         Direct,
         None = NotSet,
+        NoDimRules = NonDimensional,
     }
     
     public enum RuleLookupUseTypes {
@@ -669,6 +673,8 @@ namespace WeltaRiaEditor
         // 278, 271, 239: members of another version
         LimitationDimensionLookup,
         Simple,
+        BOMValue,
+        Quantity,
     }
     
     /// <summary>
@@ -910,6 +916,8 @@ namespace WeltaRiaEditor
         RelatedComposite,
         RelatedRiskScore,
         RelatedRiskLevel,
+        ApplianceAttribute,
+        VentilationAttribute,
         WindowQuestionValue = WindowQuestion,
         WindowWrappingQuestionValue = WrappingQuestion,
         GrilleAppQuestionValue = GrilleAppQuestion,
@@ -924,6 +932,7 @@ namespace WeltaRiaEditor
         UnitQuestion = WindowQuestion,
         WrapQuestion = WrappingQuestion,
         GALineItemQuestion = GrilleAppQuestion,
+        DimensionAttribute = WindowDimension,
     }
     
     /// <summary>
@@ -1355,10 +1364,16 @@ namespace WeltaRiaEditor
         BasePriceType,
         ProductConfigurator,
         StyleType,
+        PriceGrid,
+        PriceUpgrade,
+        ProductLayout,
+        GrilleDefinition,
+        GrilleIntercept,
         BaseUnit = BaseProductType,
         PriceConfiguration = ProductConfiguration,
         SeriesCode = Series,
         SubunitType = SubUnitType,
+        NoTemplate = NotSpecified,
     }
     
     /// <summary>

@@ -35,3 +35,6 @@ namespace WeltaRiaEditor.RuleBuilder.Core.BomRuleControls.BomRuleObjects { }
 namespace WeltaRiaEditor.RuleBuilder.Core.BomRuleControls.BomRuleActions { }
 namespace WeltaRiaEditor.EditorClassLibrary { }
 namespace EditorClassLibrary { }
+namespace WeltaRiaEditor.Common.Resources { }
+namespace WeltaRiaEditor.Common.User.RuleBuilderCore.BusinessLogic.DataModels { }
+namespace WeltaRiaEditor.Common.User.RuleBuilderCore.BusinessLogic.DataModels.SearchHelpers { }

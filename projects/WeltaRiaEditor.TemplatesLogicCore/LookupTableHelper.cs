@@ -7,7 +7,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
     /// Checks and saves a non-dimensional (attribute) lookup table through the editor's data access,
     /// as the lookup import (LookupTableImportExportManager) and the lookup screens do.
     /// </summary>
-    public static class LookupTableHelper
+    public static partial class LookupTableHelper
     {
         private static readonly char[] ms_SpecialCharacters = "\\/:*?\"<>|#%&')(;@".ToCharArray();
 

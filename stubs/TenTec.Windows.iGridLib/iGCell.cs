@@ -3,7 +3,7 @@ using System.Windows.Forms;
 
 namespace TenTec.Windows.iGridLib
 {
-    public class iGCell
+    public partial class iGCell
     {
         private readonly iGrid m_oOwner;
         private readonly DataGridViewCell m_oCell;

@@ -4,7 +4,7 @@ using System;
 
 namespace TenTec.Windows.iGridLib
 {
-    public class iGCellStyle
+    public partial class iGCellStyle
     {
         private iGBool m_eEnabled;
         private iGBool m_eReadOnly;

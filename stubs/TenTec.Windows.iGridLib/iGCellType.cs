@@ -4,6 +4,7 @@ namespace TenTec.Windows.iGridLib
     public enum iGCellType
     {
         Text,
-        Check
+        Check,
+        NotSet
     }
 }

@@ -3,7 +3,7 @@ using System.Windows.Forms;
 
 namespace TenTec.Windows.iGridLib
 {
-    public class iGColCollection
+    public partial class iGColCollection
     {
         private readonly iGrid m_oOwner;
 

@@ -4,7 +4,7 @@ using System.Windows.Forms;
 
 namespace TenTec.Windows.iGridLib
 {
-    public class iGRow
+    public partial class iGRow
     {
         private readonly DataGridViewRow m_oRow;
 

@@ -3,7 +3,7 @@ using System.Windows.Forms;
 
 namespace TenTec.Windows.iGridLib
 {
-    public class iGRowCellCollection
+    public partial class iGRowCellCollection
     {
         private readonly iGrid m_oOwner;
         private readonly DataGridViewRow m_oRow;

@@ -3,7 +3,7 @@ using System.Windows.Forms;
 
 namespace TenTec.Windows.iGridLib
 {
-    public class iGRowCollection
+    public partial class iGRowCollection
     {
         private readonly iGrid m_oOwner;
 

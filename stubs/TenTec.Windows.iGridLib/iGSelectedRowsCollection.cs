@@ -3,7 +3,7 @@ using System.Windows.Forms;
 
 namespace TenTec.Windows.iGridLib
 {
-    public class iGSelectedRowsCollection
+    public partial class iGSelectedRowsCollection
     {
         private readonly iGrid m_oOwner;
 

@@ -8,7 +8,7 @@ using System.Windows.Forms;
 
 namespace TenTec.Windows.iGridLib
 {
-    public class iGrid : Control, ISupportInitialize
+    public partial class iGrid : Control, ISupportInitialize
     {
         private readonly DataGridView m_oGrid;
 

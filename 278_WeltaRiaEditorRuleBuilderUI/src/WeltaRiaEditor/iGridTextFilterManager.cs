@@ -191,7 +191,7 @@ namespace WeltaRiaEditor
             if (this.Grid.CurCell?.Row?.Visible == false ||
                 iGridHelper.GetSelectedRows(this.Grid).Any(x => x.Visible == false))
             {
-                iGridHelper.ClearGridSelections(this.Grid, clearCellSelections: true, clearRowSelections: true);
+                iGridHelper.ClearGridSelections(this.Grid, ClearCells: true, ClearRows: true);
             }
 
             if (this.Grid.CurCell != null)

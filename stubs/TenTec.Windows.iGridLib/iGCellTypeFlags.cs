@@ -1,0 +1,14 @@
+// Stand-in for 10Tec iGrid's cell type flags (see iGrid.cs): NoTextEdit keeps a drop-down cell
+// from taking typed text.
+using System;
+
+namespace TenTec.Windows.iGridLib
+{
+    [Flags]
+    public enum iGCellTypeFlags
+    {
+        NotSet = 0,
+        NoTextEdit = 1,
+        ReadOnlyDropDownListControl = 2
+    }
+}
