@@ -38,3 +38,8 @@ namespace EditorClassLibrary { }
 namespace WeltaRiaEditor.Common.Resources { }
 namespace WeltaRiaEditor.Common.User.RuleBuilderCore.BusinessLogic.DataModels { }
 namespace WeltaRiaEditor.Common.User.RuleBuilderCore.BusinessLogic.DataModels.SearchHelpers { }
+namespace ZALDETIA.PKToolsDataAccess.QueryFramework { }
+namespace ZALDETIA.RuleBuilder.Core { }
+namespace ZALDETIA.CommonUI.Windows.Forms { }
+namespace WeltaRiaEditor.EditorClassLibrary.BOM { }
+namespace WeltaRiaEditor.RuleBuilder.UI.Core.Base { }

@@ -13,12 +13,15 @@ namespace TenTec.Windows.iGridLib
             Grid = owner;
             m_oColumn = column;
             CellStyle = new iGCellStyle(false);
+            ColHdrStyle = new iGColHdrStyle(false);
             Cells = new iGColCellCollection(owner, column);
         }
 
         public iGrid Grid { get; private set; }
 
         public iGCellStyle CellStyle { get; set; }
+
+        public iGColHdrStyle ColHdrStyle { get; set; }
 
         public iGColCellCollection Cells { get; private set; }
 

@@ -2,7 +2,7 @@
 // members, so the headers keep the grid's look.
 namespace TenTec.Windows.iGridLib
 {
-    public class iGColHdrStyle
+    public partial class iGColHdrStyle
     {
         /// <summary>The designer passes a flag here; the stand-in makes no use of it.</summary>
         public iGColHdrStyle(bool flag)

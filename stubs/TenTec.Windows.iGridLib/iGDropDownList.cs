@@ -9,10 +9,10 @@ namespace TenTec.Windows.iGridLib
     {
         public iGDropDownList()
         {
-            Items = new List<iGDropDownListItem>();
+            Items = new iGDropDownListItemCollection();
         }
 
-        public List<iGDropDownListItem> Items { get; private set; }
+        public iGDropDownListItemCollection Items { get; private set; }
 
         public object GetItemByValue(object value, bool firstByOrder)
         {

@@ -1,5 +1,7 @@
 // Members of the iGrid stand-in (see iGrid.cs) that 278's grid helpers call: the current and
 // selected cells, the selection actions and the commit of a pending edit.
+using System;
+using System.Drawing;
 using System.Windows.Forms;
 
 namespace TenTec.Windows.iGridLib
@@ -7,6 +9,53 @@ namespace TenTec.Windows.iGridLib
     public partial class iGrid
     {
         private iGSelectionMode m_eSelectionMode;
+        private EventHandler m_oSelectionChanged;
+        private iGColHdrClickEventHandler m_oColHdrClick;
+
+        /// <summary>Raised when the selected cells or rows change.</summary>
+        public event EventHandler SelectionChanged
+        {
+            add
+            {
+                if (m_oSelectionChanged == null)
+                {
+                    m_oGrid.SelectionChanged += OnGridSelectionChanged;
+                }
+                m_oSelectionChanged += value;
+            }
+            remove { m_oSelectionChanged -= value; }
+        }
+
+        /// <summary>Raised when the user clicks a column's header.</summary>
+        public event iGColHdrClickEventHandler ColHdrClick
+        {
+            add
+            {
+                if (m_oColHdrClick == null)
+                {
+                    m_oGrid.ColumnHeaderMouseClick += OnGridColumnHeaderMouseClick;
+                }
+                m_oColHdrClick += value;
+            }
+            remove { m_oColHdrClick -= value; }
+        }
+
+        // The look of the grid as the designer sets it; the stand-in keeps the grid's own look.
+        public iGControlPaintAppearance Appearance { get; set; }
+
+        public bool AutoResizeCols { get; set; }
+
+        public Color BorderColor { get; set; }
+
+        public iGBorderStyle BorderStyle { get; set; }
+
+        public iGRowPattern DefaultAutoGroupRow { get; } = new iGRowPattern();
+
+        public iGRowPattern DefaultRow { get; } = new iGRowPattern();
+
+        public iGGridLines GridLines { get; } = new iGGridLines();
+
+        public iGHeader Header { get; } = new iGHeader();
 
         public iGCellCollection Cells
         {
@@ -60,6 +109,16 @@ namespace TenTec.Windows.iGridLib
             {
                 m_oGrid.EndEdit();
             }
+        }
+
+        private void OnGridSelectionChanged(object sender, EventArgs e)
+        {
+            m_oSelectionChanged?.Invoke(this, e);
+        }
+
+        private void OnGridColumnHeaderMouseClick(object sender, DataGridViewCellMouseEventArgs e)
+        {
+            m_oColHdrClick?.Invoke(this, new iGColHdrClickEventArgs(e.ColumnIndex));
         }
 
         public void PerformAction(iGActions action)

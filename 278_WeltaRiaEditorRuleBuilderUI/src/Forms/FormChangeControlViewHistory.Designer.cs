@@ -634,7 +634,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Forms
 			resources.ApplyResources(iGColPattern3, "iGColPattern3");
 			iGColPattern4.CellStyle = this.iGrid1Col3CellStyle;
 			iGColPattern4.ColHdrStyle = this.iGrid1Col3ColHdrStyle;
-			iGColPattern4.Key = "WIndowMachineName";
+			iGColPattern4.Key = "WindowMachineName";
 			resources.ApplyResources(iGColPattern4, "iGColPattern4");
 			iGColPattern5.CellStyle = this.iGrid1Col4CellStyle;
 			iGColPattern5.ColHdrStyle = this.iGrid1Col4ColHdrStyle;

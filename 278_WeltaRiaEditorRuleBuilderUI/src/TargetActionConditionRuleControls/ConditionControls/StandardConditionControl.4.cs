@@ -14,16 +14,6 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
     public partial class StandardConditionControl : BaseControl
     {
         /// <summary>
-        /// When set, the visibility column exists and each row builder must either fill in or
-        /// disable that column's cell.
-        /// </summary>
-        private bool m_bSetVisibilityColumnData;
-        /// <summary>
-        /// This starts as null and is filled on first use by the detail drawing row builder.
-        /// </summary>
-        private IEnumerable<DetailDrawing> m_lAvailableDetailDrawings;
-
-        /// <summary>
         /// Creates a row for a free text question.  This row is populated with all of the required information
         /// allowing the user to create a condition based upon this free text question.
         /// </summary>

@@ -5,7 +5,7 @@ using WeltaRiaEditor.PKToolsApplicationObject;
 using WeltaRiaEditor.PKToolsBusinessLogic;
 using WeltaRiaEditor.PKToolsDataAccess;
 using WeltaRiaEditor.RuleBuilder.Core;
-using Strings = WeltaRiaEditor.RuleBuilder.Core.Strings;
+using Strings = WeltaRiaEditor.RuleBuilder.UI.Strings;
 
 namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ConditionControls
 {

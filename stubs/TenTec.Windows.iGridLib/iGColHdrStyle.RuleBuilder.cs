@@ -1,0 +1,9 @@
+// Members of the iGrid stand-in's column header style (see iGrid.cs) that 278's forms set.
+namespace TenTec.Windows.iGridLib
+{
+    public partial class iGColHdrStyle
+    {
+        /// <summary>Whether the header shows the column's sort arrow.</summary>
+        public iGBool SortInfoVisible { get; set; }
+    }
+}

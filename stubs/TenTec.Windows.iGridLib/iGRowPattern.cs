@@ -1,0 +1,10 @@
+// Stand-in for 10Tec iGrid's row pattern (see iGrid.cs): the heights new rows take.
+namespace TenTec.Windows.iGridLib
+{
+    public class iGRowPattern
+    {
+        public int Height { get; set; }
+
+        public int NormalCellHeight { get; set; }
+    }
+}
