@@ -1392,7 +1392,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI {
 			pd.DialogText = startText;
 			pd.RunInDialogMode = true;
 			pd.DialogModeWorkHandler = handler;
-			pd.Owner = Window.GetWindow(this);
+			pd.Owner = System.Windows.Window.GetWindow(this);
 			pd.WindowStartupLocation = pd.Owner != null ? WindowStartupLocation.CenterOwner : WindowStartupLocation.CenterScreen;
 			if (pd.ShowDialog() == true) {
 				string result = (string)pd.Result;

@@ -8,7 +8,7 @@ namespace TormeVex
 	/// word-wrapped to the box, one button per choice of the buttons given, and ShowDialog returns
 	/// the choice pressed.
 	/// </summary>
-	public class ZALDETIAMessageBox : Form
+	public partial class ZALDETIAMessageBox : Form
 	{
 		public ZALDETIAMessageBox(string Text, string Caption, MessageBoxButtons Buttons)
 		{

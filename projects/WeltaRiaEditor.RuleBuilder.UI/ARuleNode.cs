@@ -37,6 +37,28 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             MultiSelected = forceSelect || !MultiSelected;
         }
 
+        /// <summary>Takes the node and the nodes under it out of the multi-selection.</summary>
+        public void ClearMultiSelection()
+        {
+            MultiSelected = false;
+            if (ChildRules != null)
+            {
+                foreach (ARuleNode child in ChildRules)
+                {
+                    child.ClearMultiSelection();
+                }
+            }
+        }
+
+        /// <summary>
+        /// Whether the two nodes stand for the same record: rules and groups number their IDs
+        /// apart, so a rule and a group with one ID are different records.
+        /// </summary>
+        public bool SameRecord(ARuleNode other)
+        {
+            return other != null && other.ID == ID && other.IsGroup == IsGroup;
+        }
+
         /// <summary>
         /// Where a stored description without a split point turns from the action to its
         /// conditions: the start of its first " for " (the conditions' text begins "for ... units
