@@ -1,4 +1,5 @@
 Imports TormeVex
+Imports TormeVex.Scheduling
 Imports TormeVex.Constants
 Imports ZALDETIA.PKLibrary.Constants
 Imports WeltaRia

@@ -109,7 +109,7 @@ Partial Public Class BillOfMaterials
             Dim sUnit As String
 
             ' The unit is used only to resolve the "Manawa Loose" work center below.
-            sUnit = VSAPKLibrary.LibraryObject.RunPKLibraryClassFunction(1029, "BillOfMaterials_Routings_AssemblyInstructions",
+            sUnit = LibraryObject.RunPKLibraryClassFunction(1029, "BillOfMaterials_Routings_AssemblyInstructions",
                 "GetProductionLine_Units_Wood", dimValuesforUnit)
 
             For iFolder = 0 To Common.Windows(iFolderForManawa).MultiLevelBOM.Count - 1

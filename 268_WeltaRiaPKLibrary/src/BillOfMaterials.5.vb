@@ -373,7 +373,7 @@ Partial Public Class BillOfMaterials
         Dim sPosID As String = ""
         If oGls.glass.Count > 0 Then
             Dim oGls0 As Glass = oGls.glass(0)
-            Dim oLocation As Location = VSAPKLibrary.LibraryObject.RunPKLibraryClassFunction(1008, "GrilleAppQuestionFiltering_Grids", "GetGlassLocation", oWindow, oGls0)
+            Dim oLocation As Location = LibraryObject.RunPKLibraryClassFunction(1008, "GrilleAppQuestionFiltering_Grids", "GetGlassLocation", oWindow, oGls0)
             sPosID = oLocation.ToString
         End If
 
@@ -429,7 +429,7 @@ Partial Public Class BillOfMaterials
             iPnlNo = iPnlNo + 1
 
             'Get Pos Info
-            Dim oLocation As Location = VSAPKLibrary.LibraryObject.RunPKLibraryClassFunction(1008, "GrilleAppQuestionFiltering_Grids", "GetGlassLocation", oWindow, oGls)
+            Dim oLocation As Location = LibraryObject.RunPKLibraryClassFunction(1008, "GrilleAppQuestionFiltering_Grids", "GetGlassLocation", oWindow, oGls)
             Dim sPosID As String = oLocation.ToString
 
             Dim sPnlNo As String = ""

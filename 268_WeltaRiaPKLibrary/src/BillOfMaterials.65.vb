@@ -40,7 +40,7 @@ Partial Public Class BillOfMaterials
            Dim strUnit As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True, "")
            Dim strFrame As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Frame Type", True, "")
 
-           Dim strAssembly As String = VSAPKLibrary.LibraryObject.RunPKLibraryClassFunction(1029, "BillOfMaterials_Routings_AssemblyInstructions", "GetProductionLine_Units_Wood", New Object() {oWindow, "Unit"})
+           Dim strAssembly As String = LibraryObject.RunPKLibraryClassFunction(1029, "BillOfMaterials_Routings_AssemblyInstructions", "GetProductionLine_Units_Wood", New Object() {oWindow, "Unit"})
            Dim strWndowProduct As String = CSSharedFunctions.CustomString("ReturnWindowProductName", Nothing, oWindow)
            If CSSharedFunctions.BOM_CheckRouteCodeExist(oAssembly, "Bradedor Extrusions") = False And Not (oWindow.SeriesName = "Forgent Series") Then
                ' Skips the Bradedor routing for three cases: a non-radius part whose profile has
@@ -174,7 +174,7 @@ Partial Public Class BillOfMaterials
            Dim strWorkcenterName As String = ""
            Dim strDefaultCuttingMachine As String = GetInstructionValues(oPart.Instructions("Default Cutting Machine"))
 
-           Dim oMachine As DataTable = CSSharedFunctions.BOM_GetMetalCuttingMachineInfo(VSAPKLibrary.LibraryObject, strDefaultCuttingMachine)
+           Dim oMachine As DataTable = CSSharedFunctions.BOM_GetMetalCuttingMachineInfo(LibraryObject, strDefaultCuttingMachine)
 
            If oMachine IsNot Nothing Then
                ' If the machine table has several rows, the last row with a usable value sets the

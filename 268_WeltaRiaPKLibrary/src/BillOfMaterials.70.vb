@@ -137,7 +137,7 @@ Partial Public Class BillOfMaterials
                                             fTongueLength = 6.0
                                         End If
                                         sQuantity = fCutstockWidth / fTongueLength
-                                        fQuantity = GeneralMath.Round(sQuantity, 1, RoundDirection.Away)
+                                        fQuantity = GeneralMath.Round(CSng(sQuantity), 1, RoundDirection.Away)
                                         fCenterLength = fCutstockWidth / fQuantity
                                         ' Round to the nearest 64th
                                         fCenterLength = GeneralMath.Round(fCenterLength, 0.015625, RoundDirection.Nearest)

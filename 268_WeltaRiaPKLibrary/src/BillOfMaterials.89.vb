@@ -1,4 +1,5 @@
 Imports TormeVex
+Imports TormeVex.GeneralMath
 Imports WeltaRia
 
 Partial Public Class BillOfMaterials

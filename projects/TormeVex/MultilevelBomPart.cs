@@ -4,7 +4,7 @@ namespace TormeVex
 {
     /// <summary>A part of an assembly: its code (ID), quantity (Value), where it is stocked and its instructions.</summary>
     [Serializable]
-    public class MultilevelBomPart
+    public partial class MultilevelBomPart
     {
         public MultilevelBomPart()
         {

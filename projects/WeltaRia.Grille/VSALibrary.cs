@@ -4,7 +4,7 @@ using System.Reflection;
 namespace WeltaRia
 {
     /// <summary>The generic PK library, made when the PK has none: it runs its own public functions by name.</summary>
-    public class VSALibrary : AVSALibrary
+    public partial class VSALibrary : AVSALibrary
     {
         public override object RunFunction(string FunctionName, params object[] Parameters)
         {

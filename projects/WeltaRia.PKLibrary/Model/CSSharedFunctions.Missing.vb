@@ -11,12 +11,13 @@ Partial Public Class CSSharedFunctions
     End Function
 
     ''' <summary>
-    ''' The time a user stamp carries (UserTimeStamp): this machine's local time; the label the
-    ''' caller appends is left as it is.
+    ''' The time a user stamp or a bill's creation date carries (UserTimeStamp, the bill of
+    ''' materials): this machine's local time, else universal time moved by the offset given; the
+    ''' label the caller appends is left as it is.
     ''' </summary>
-    Private Shared Function GetDateTime(ByVal oLibrary As AVSALibrary, ByVal UseLocalTime As Boolean, ByRef Label As String, ByVal TimeZone As TimeZoneInfo) As Date
-        If TimeZone Is Nothing OrElse UseLocalTime Then Return Date.Now
-        Return TimeZoneInfo.ConvertTime(Date.Now, TimeZone)
+    Public Shared Function GetDateTime(ByVal oLibrary As AVSALibrary, ByVal UseLocalTime As Boolean, ByRef Label As String, ByVal TimeZone As TimeSpan) As Date
+        If UseLocalTime Then Return Date.Now
+        Return Date.UtcNow.Add(TimeZone)
     End Function
 
     ''' <summary>
@@ -45,6 +46,24 @@ Partial Public Class CSSharedFunctions
     ''' <summary>A hardware subdock unit: its windowset's name says so, as the other product checks read it.</summary>
     Public Shared Function CC_IsHardwareSubdock(ByVal oWindow As Window) As Boolean
         Return oWindow IsNot Nothing AndAlso oWindow.ParentWindowset IsNot Nothing AndAlso oWindow.ParentWindowset.Name.Contains("Subdock")
+    End Function
+
+    ''' <summary>A unit made at the Fenvalor plant: its manufacturing location answer, as the bill of materials reads Manawa's.</summary>
+    Public Shared Function CC_IsFenvalor(ByVal oWindow As Window) As Boolean
+        Return GetQuestionCurrentBackEndValue(oWindow, "Internal Use", "Manufacturing Location", True, "") = "Fenvalor"
+    End Function
+
+    ''' <summary>
+    ''' Whether a unit runs the Zenririx bill of materials: its root unit's windowset's name says so,
+    ''' as CC_RunFentechBOM reads the root unit and the other product checks the windowset's name.
+    ''' </summary>
+    Public Shared Function CC_RunZenririxBOM(ByVal oWindow As Window) As Boolean
+        If oWindow Is Nothing Then Return False
+        Dim vParent As Window = oWindow
+        Do While vParent.ParentWindow IsNot Nothing
+            vParent = vParent.ParentWindow
+        Loop
+        Return vParent.ParentWindowset IsNot Nothing AndAlso vParent.ParentWindowset.Name.Contains("Zenririx")
     End Function
 
     ''' <summary>A wood/metal hardware subdock unit: a subdock whose windowset's name says Wood/Metal.</summary>

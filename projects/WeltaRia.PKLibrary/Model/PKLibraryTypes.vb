@@ -100,3 +100,20 @@ Namespace Global.TormeVex.Enumerations
     End Enum
 
 End Namespace
+
+''' <summary>The library a bill of materials names when it runs the routings and assembly instructions (PK library 1029).</summary>
+Public Enum LibType
+    BillOfMaterial = 1029
+End Enum
+
+''' <summary>The class libraries a bill of materials names by kind: its hardware bill (PK library 1025).</summary>
+Public Class VSATypes
+    Public Enum VSAClassLibraryTypes
+        VSAClassLibrary_BillOfMaterials = 1025
+    End Enum
+End Class
+
+''' <summary>The route codes a bill of materials names (the IDs its other calls pass for the same routes).</summary>
+Public Enum RouteCodes
+    BradedorPurchasing = 107
+End Enum
