@@ -272,7 +272,7 @@ Partial Public Class BillOfMaterials_Wrapping
             Next
 
             ' Mull casing info for the whole group, used when the per-side groups are built.
-            Dim hash_AllMulls_CasingInfo As Dictionary(Of Mull, MilenixInteriorMullCasingInfo) = _
+            Dim hash_AllMulls_CasingInfo As Dictionary(Of Mull, CommonConstants.MilenixInteriorMullCasingInfo) = _
                                         CSSharedFunctions.GetInteriorMullCasingInfo(SMG)
 
             ' When no side lists come back for corner or grouped units, they are built here.
@@ -850,7 +850,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                             If bWindowCoveringOrientation_Side1 Then
                                                 bSideLeftCornerCoveredByWidow = True
                                                 If bGNotCombo Then
-                                                    Dim dAngleOfDeflection As Single = BB_GetAngleofDeflection(oSegsWinList_gSeg(iInd).ParentWindowset, False)
+                                                    Dim dAngleOfDeflection As Single = CommonConstants.BB_GetAngleofDeflection(oSegsWinList_gSeg(iInd).ParentWindowset, False)
                                                     bCornerJamb_Side1TurnedOffExteriorDepthAdjustment = False
                                                     ' The cut angle splits what is left of the
                                                     ' deflection. A deflection of 45 gives (180 - 45) /
@@ -897,7 +897,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                             If bWindowCoveringOrientation_Side2 Then
                                                 bSideRightCornerCoveredByWidow = True
                                                 If bGNotCombo Then
-                                                    Dim dAngleOfDeflection As Single = BB_GetAngleofDeflection(oSegsWinList_gSeg(iInd).ParentWindowset, False)
+                                                    Dim dAngleOfDeflection As Single = CommonConstants.BB_GetAngleofDeflection(oSegsWinList_gSeg(iInd).ParentWindowset, False)
                                                     bCornerJamb_Side2TurnedOffExteriorDepthAdjustment = False
                                                     dCornerJamb_Side2OriginalCutAngleInDegrees = (180 - dAngleOfDeflection) / 2
                                                     dCornerJamb_Side2OriginalUnitBevel = 90 - dCornerJamb_Side2OriginalCutAngleInDegrees

@@ -292,7 +292,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                                  CSSharedFunctions.GetConfigurationsCompSegs_ADPTempWorkaround(New WindowList(New AWindow() {mullTempWin}), False, False, True)
                                                 If Not comps Is Nothing Then
                                                     For Each comp As CompSegment In comps
-                                                        If comp.Orientation = VSAPKLibrary.Orientation.Fixed Then
+                                                        If comp.Orientation.ToString() = "Fixed" Then
                                                             origWid -= comp.CompLength
                                                             Exit For
                                                         End If

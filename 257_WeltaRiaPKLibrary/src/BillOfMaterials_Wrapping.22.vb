@@ -55,7 +55,7 @@ Partial Public Class BillOfMaterials_Wrapping
         End If
         ' Created once for the method and passed to every CreatePartByLookup call below.
         Dim MullInstructionList As New MultilevelBomInstructionList
-        If CType(SMG.Mulls, ArrayList).Count > 0 Then
+        If SMG.Mulls.Count > 0 Then
             ' This is the level 0 assembly. It is added to Common.MultiLevelBOM only if a mull
             ' node was added to it.
             Dim BOM_MullComponents As New MultilevelBom("Mull Components", 0)
@@ -91,7 +91,7 @@ Partial Public Class BillOfMaterials_Wrapping
             ' the group is kept, along with factory mulls also found in Common.Mulls. Otherwise a
             ' mull is kept only if it appears in Common.Mulls, whatever its type.
             Dim doEvens As Boolean = CType(SMG.WIDs(0) Is Common.Windows(0), Boolean)
-            For Each loopMull As Mull In CType(SMG.Mulls, ArrayList)
+            For Each loopMull As Mull In SMG.Mulls
                 If doEvens Then
                     If loopMull.MullType = MullTypes.FieldMull Then
                         ListOfMulls.Add(loopMull)

@@ -134,8 +134,8 @@ Partial Public Class BillOfMaterials_Wrapping
                     dL_PartThickness = 3.0#
 
                     'get type
-                    Dim dict As Dictionary(Of Mull, MilenixInteriorMullCasingInfo) = GetInteriorMullCasingInfo(oSMG)
-                    Dim mullInteriorCasingInfoValue As MilenixInteriorMullCasingInfo = MilenixInteriorMullCasingInfo.None
+                    Dim dict As Dictionary(Of Mull, CommonConstants.MilenixInteriorMullCasingInfo) = GetInteriorMullCasingInfo(oSMG)
+                    Dim mullInteriorCasingInfoValue As CommonConstants.MilenixInteriorMullCasingInfo = CommonConstants.MilenixInteriorMullCasingInfo.None
                     If dict.ContainsKey(oMull) Then
                         mullInteriorCasingInfoValue = dict.Item(oMull)
                     End If

@@ -79,23 +79,23 @@ Partial Public Class BillOfMaterials_Wrapping
 		WinIsVistaLuxeCasementAwningDirectSet = CC_IsVistaLuxeCasementAwningDirectSet(oWindow)
 
 		'get the door hinging direction
-		WinHingeDirection = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Hinging", True, "")
+		WinHingeDirection = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Hinging", True, "")
 
 		'get the frame type
 
-		WinDrFrameType = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Frame Type", True, "")
-		strOperation = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Operation", True, "")
+		WinDrFrameType = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Frame Type", True, "")
+		strOperation = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Operation", True, "")
 
 
-		SDrSLTFrameType = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Sidelite Operation", True, "")
-		strFrameModel = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True, "")
-		strSLTFrameThickness = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Frame Thickness", True, "")
+		SDrSLTFrameType = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Sidelite Operation", True, "")
+		strFrameModel = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True, "")
+		strSLTFrameThickness = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Frame Thickness", True, "")
 		' Jamb depth is read from the parent wrapping, not the unit, and is only used by the
 		' inswing-door fixed-light check.
-		strJambDepth = GetQuestionCurrentBackEndValue(oWindow.ParentWrapping, "Casing-Jambs-Trim", "Jamb Depth", True, "")
+		strJambDepth = CommonConstants.GetQuestionCurrentBackEndValue(oWindow.ParentWrapping, "Casing-Jambs-Trim", "Jamb Depth", True, "")
 
 		Dim sngJambDepth As Single = 0
-		sngJambDepth = Frac2Num(strJambDepth)
+		sngJambDepth = CommonConstants.Frac2Num(strJambDepth)
 
 		' Complementary products in this series skip this block and are matched by the general
 		' branches below. Branch order matters: a unit that passes several checks takes the first

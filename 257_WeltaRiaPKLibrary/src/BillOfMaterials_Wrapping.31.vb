@@ -31,7 +31,7 @@ Partial Public Class BillOfMaterials_Wrapping
         ' The angle is matched exactly against 30, 45 and 90 below. A casement bay at any
         ' other angle gets no interior part number, no exterior cover and no filler. A Classic
         ' Series bay at such an angle still gets the PVC cover added at the end.
-        Dim dAngle As Single = BB_GetAngleofDeflection(Common.Windows.Item(0).ParentWindowset, False)
+        Dim dAngle As Single = CommonConstants.BB_GetAngleofDeflection(Common.Windows.Item(0).ParentWindowset, False)
         Dim dCoverLength As Single
         Dim dMullHeight As Single
         Dim dCoverThickness As Single

@@ -7,6 +7,7 @@ Imports WeltaRia.PKLibrary.CommonConstants
 Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 Imports TormeVex.PKComponentsSettings
 Imports TormeVex
+Imports TormeVex.GeneralMath
 Imports System.Data.SqlClient
 Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports WeltaRia.PKLibrary.PrehungSharedFunctions

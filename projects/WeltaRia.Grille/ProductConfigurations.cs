@@ -109,6 +109,9 @@ namespace WeltaRia
         TripleSideBySide,
         twopiecethumb,
         Wall,
-        ufNull
+        ufNull,
+        BowArgon,
+        Det,
+        DetDet
     }
 }

@@ -1460,6 +1460,8 @@ namespace WeltaRia
         Dome_Ellipse_Circle,
         Rectangle_Bent_Sides,
         SemicircleGlass,
-        CircleGlass
+        CircleGlass,
+        ArchTopPicture,
+        Seat45Degree
     }
 }

@@ -1,0 +1,69 @@
+Imports System.Collections
+Imports TormeVex
+Imports WeltaRia
+Imports Xunit
+
+''' <summary>
+''' 268's bill of materials (PK library 240) and 257's wrapping bill (PK library 1028), created by
+''' the class factory as the library runs its classes by ID.
+''' </summary>
+Public Class BillOfMaterialsClassTests
+
+    ''' <summary>A unit whose "Unit Type" answer is the one given, in a window set, group and common of its own.</summary>
+    Private Shared Function UnitOfType(ByVal database As LocalDatabase, ByVal unitType As String) As Window
+        Dim unit As New Window
+        Dim asUnit As AWindow = unit
+        Dim windowset As New Windowset With {.Name = "Double Hung", .DisplayName = "Double Hung"}
+        windowset.Windows.Add(unit)
+        asUnit.ParentWindowset = windowset
+        Dim group As New WindowGroup
+        group.WindowSets.Add(windowset)
+        windowset.ParentWindowGroup = group
+        asUnit.SeriesName = "Classic Series"
+        asUnit.SubUnitName = "Unit"
+        asUnit.PropertyBag = New Hashtable
+        asUnit.Dimensions = New DimensionList
+        asUnit.DataAccess = database.Open()
+        asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New Hashtable}
+        unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit"})
+        unit.QuestionGroups("Unit").Questions.Add(New Question With {.BackendName = "Unit Type", .Visible = True, .CurrentAnswer = New Answer With {.BackendName = unitType, .Visible = True}})
+        Dim common As New VSACommon With {.WrappingQuestionGroups = New QuestionGroupList, .LibraryObject = asUnit.LibraryObject}
+        common.Windows.Add(unit)
+        asUnit.ParentCommon = common
+        Return unit
+    End Function
+
+    <Fact>
+    Public Sub ASashOnlyOrdersFrameAssemblyIsMarkedAsNotIncluded()
+        Using database As New LocalDatabase()
+            Dim unit As AWindow = UnitOfType(database, "Sash Only")
+            Dim frame As New MultilevelBom("Frame", 1)
+            unit.MultiLevelBOM.Add(frame)
+
+            ' As the wrapping's bill runs it, by library ID.
+            unit.LibraryObject.RunPKLibraryClassFunction(240, "BillOfMaterials", "AddIsSubUnitIncludedAssemblyInstruction", New Object() {unit, frame})
+
+            Assert.Equal("False", frame.Instructions.Item("Is Subunit Included").Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AWrappingGuideTakesTheOverallDimensionsInDecimalAndFractionalInches()
+        Using database As New LocalDatabase()
+            Dim unit As AWindow = UnitOfType(database, "Complete Unit")
+            Dim common As AVSACommon = unit.ParentCommon
+            Dim dimensions As New QuestionGroup With {.BackendName = "Overall Dimensions", .Name = "Overall Dimensions"}
+            dimensions.Questions.Add(New Question With {.BackendName = "Width", .DisplayName = "Width", .Visible = True, .CurrentFloatValue = 36.5F})
+            common.WrappingQuestionGroups.Add(dimensions)
+            Dim guide As New MultilevelBom("Interior Casing/Accessories", 1)
+            common.MultiLevelBOM.Add(guide)
+
+            ' As the bill of materials runs it, by library ID.
+            unit.LibraryObject.RunPKLibraryClassFunction(1028, "BillOfMaterials_Wrapping", "AddWrappingAssemblyInstructions", New Object() {common})
+
+            Assert.Equal("36.5", guide.Instructions.Item("Width").Value)
+            Assert.Equal("36 1/2""", guide.Instructions.Item("Width (Fractional Inches)").Value)
+        End Using
+    End Sub
+
+End Class
