@@ -2,7 +2,6 @@ Imports System.Collections.Generic
 Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports WeltaRia
 Imports System.Math
-Imports WeltaRia.PKLibrary.CommonConstants
 Partial Public Class WindowDrawing
     Inherits GeneratedScript_Drawing
 

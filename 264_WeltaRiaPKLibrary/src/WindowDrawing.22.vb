@@ -100,7 +100,7 @@ Partial Public Class WindowDrawing
         Dim endAngle As Single = 0
         Dim swingAngle As Single = 0
 
-        winRadiusList = New WindowList(1)
+        winRadiusList = New WindowList()
         Dim IndividualRadius As Boolean = False
 
         'update an array of the dlo/glass/frame layer names so that we always know if we are drawing in the right layers
@@ -757,7 +757,7 @@ Partial Public Class WindowDrawing
 
         If Not oDrawRegion Is Nothing Then
             For Each oRegionItem As DrawRegion.RegionItem In oDrawRegion.RegionItems
-                Select Case oRegionItem.eType
+                Select Case oRegionItem.Type
                     Case DrawRegion.RegionType.Line
                         alRegionLines.Add(oRegionItem.Item)
                     Case Else

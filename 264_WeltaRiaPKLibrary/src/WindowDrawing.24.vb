@@ -94,7 +94,7 @@ Partial Public Class WindowDrawing
 
 
                 'Calculate coordinates of points 
-                oCompSegmentConnPoint = SharedLibrary.CalcComLengthHelpers.GetConnectionLoc(oCompSegmentC.OffsetSegment, oCompSegment.OffsetSegment, , -oCompSegment.RightHornThickness)
+                oCompSegmentConnPoint = SharedLibrary.CalcComLengthHelpers.GetConnectionLoc(oCompSegmentC.OffsetSegment, oCompSegment.OffsetSegment, 0, -oCompSegment.RightHornThickness)
 
 
                 If oCompSegmentC.OffsetSegment.Seg.SegmentType = SegmentTypes.Line AndAlso oCompSegmentC.OffsetSegment.StartPoint.Y < oCompSegmentConnPoint.Y AndAlso oCompSegmentC.OffsetSegment.EndPoint.Y < oCompSegmentConnPoint.Y Then
@@ -108,7 +108,7 @@ Partial Public Class WindowDrawing
                         'reset CompSegment C
                         oCompSegmentC = alCompSegmentsWithOffset(iCurrentSeg - 2)
                     End If
-                    oCompSegmentConnPoint = SharedLibrary.CalcComLengthHelpers.GetConnectionLoc(oCompSegmentC.OffsetSegment, oCompSegment.OffsetSegment, , -oCompSegment.RightHornThickness)
+                    oCompSegmentConnPoint = SharedLibrary.CalcComLengthHelpers.GetConnectionLoc(oCompSegmentC.OffsetSegment, oCompSegment.OffsetSegment, 0, -oCompSegment.RightHornThickness)
                 End If
 
                 If Not oCompSegmentConnPoint Is Nothing Then
@@ -147,7 +147,7 @@ Partial Public Class WindowDrawing
             If oCompSegment.LeftHornOffset <> 0 Then
 
                 'Calculate coordinates of points 
-                oCompSegmentConnPoint = SharedLibrary.CalcComLengthHelpers.GetConnectionLoc(oCompSegmentC.OffsetSegment, oCompSegment.OffsetSegment, , -oCompSegment.LeftHornThickness)
+                oCompSegmentConnPoint = SharedLibrary.CalcComLengthHelpers.GetConnectionLoc(oCompSegmentC.OffsetSegment, oCompSegment.OffsetSegment, 0, -oCompSegment.LeftHornThickness)
 
                 ' Same fallback as above, but this branch moves the point by subtracting the
                 ' thickness.
@@ -180,7 +180,7 @@ Partial Public Class WindowDrawing
 
 
                 'Calculate coordinates of points 
-                oCompSegmentConnPoint = SharedLibrary.CalcComLengthHelpers.GetConnectionLoc(oCompSegmentB.OffsetSegment, oCompSegment.OffsetSegment, , -oCompSegment.RightHornThickness)
+                oCompSegmentConnPoint = SharedLibrary.CalcComLengthHelpers.GetConnectionLoc(oCompSegmentB.OffsetSegment, oCompSegment.OffsetSegment, 0, -oCompSegment.RightHornThickness)
                 If Not oCompSegmentConnPoint Is Nothing Then
                     oCompSegmentB.OffsetSegment.StartPoint = oCompSegmentConnPoint
                 Else

@@ -102,7 +102,7 @@ Partial Public Class WindowDrawing
                 ODLOOffset = DLOOffset + dOffsets
             End If
             ' The enum name with underscores turned into spaces gives "Width Split Proportion".
-            DrawingInfo.Parameters.AddOrSetValue("Proportion Type", Replace(DrawingProportionTypes.Width_Split_Proportion.ToString, "_", " "))
+            DrawingInfo.Parameters.AddOrSetValue("Proportion Type", Replace("Width_Split_Proportion", "_", " "))
 
             DrawingInfo.Parameters.AddOrSetValue("Left Proportion", IDLOOffset)
             DrawingInfo.Parameters.AddOrSetValue("Right Proportion", ODLOOffset)

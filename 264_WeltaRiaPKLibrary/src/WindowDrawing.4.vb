@@ -1,7 +1,6 @@
 Imports TormeVex
 Imports ZALDETIA.DataAccessInterface
 Imports WeltaRia.PKLibrary.CSSharedFunctions
-Imports WeltaRia.PKLibrary.CommonConstants
 
 Partial Public Class WindowDrawing
     Inherits Global.WeltaRia.PKLibrary.GeneratedScript_Drawing

@@ -91,7 +91,7 @@ Partial Public Class WindowDrawing
                         bAreGlassFlipped = True
                         ' Snapshot the glass list before drawing so the answers can be copied back
                         ' onto the glass left after drawing.
-                        listOriginalGlass.AddRange(CType(window.glass, ArrayList).Clone())
+                        listOriginalGlass.AddRange(window.glass)
                     End If
 
                     window.PropertyBag.Remove(key)
@@ -176,7 +176,7 @@ Partial Public Class WindowDrawing
                 If bRunSlidingDoorToStileAndRailDoorWorkflow Then
                     ' Grilles are restored only when every glass had grilles saved, and only onto
                     ' glass left with none. Grilles set during drawing are kept.
-                    If parentIsLoadingConfiguration AndAlso (dictGrillesOnGlass.Count = CType(window.glass, ArrayList).Count) Then
+                    If parentIsLoadingConfiguration AndAlso (dictGrillesOnGlass.Count = window.glass.Count) Then
                         glassCount = 0
 
                         'Re-assign the grilles from the dictionary back to the glass.
@@ -188,11 +188,11 @@ Partial Public Class WindowDrawing
                         Next
                     End If
                     'TFS # 1408 : Code to make the grille bars to be redrawn in case there is no grille width or color value available.
-                    If ((Not window.Grillepattern Is Nothing) AndAlso window.Grillepattern.GPI > 0) AndAlso (CType(window.Grillepattern.GrilleBars, ArrayList).Count = 0) Then
+                    If ((Not window.Grillepattern Is Nothing) AndAlso window.Grillepattern.GPI > 0) AndAlso (window.Grillepattern.GrilleBars.Count = 0) Then
                         window.Grillepattern.ApplyLayout()
-                        If CType(window.Grillepattern.GrilleBars, ArrayList).Count > 0 Then
-                            CType(window.Grillepattern.GrilleBarsOriginal, ArrayList).Clear()
-                            CType(window.Grillepattern.GrilleBarsOriginal, ArrayList).AddRange(window.Grillepattern.GrilleBars)
+                        If window.Grillepattern.GrilleBars.Count > 0 Then
+                            window.Grillepattern.GrilleBarsOriginal.Clear()
+                            window.Grillepattern.GrilleBarsOriginal.AddRange(window.Grillepattern.GrilleBars)
                             window.DrawGrilleBars()
                         End If
                     End If

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace WeltaRia
 {
     /// <summary>Sub-units of a unit (sashes, glass, panels...).</summary>
-    public class SubUnitList : WindowList
+    public partial class SubUnitList : WindowList
     {
         /// <summary>The sub-units of that kind, in order.</summary>
         public WindowList GetByType(SubUnitTypes SubUnitType)

@@ -12,10 +12,10 @@ namespace WeltaRia
         /// <summary>The limitations the program's own checks found for this group.</summary>
         public LimitationList InclusionLimitations { get; } = new LimitationList();
 
-        /// <summary>The drawing of the group: no prime containers until a renderer draws it.</summary>
+        /// <summary>The drawing of the group (see WindowGroup.WindowDrawing.cs).</summary>
         public override ArrayList GetPrimeContainers()
         {
-            return new ArrayList();
+            return GetDrawnPrimeContainers();
         }
 
         public virtual DrawingSectionList GetAvailableDrawings()

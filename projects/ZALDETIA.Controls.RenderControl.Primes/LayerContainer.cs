@@ -7,7 +7,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     /// A named layer of primitives; Limits is the rectangle they cover, grown by AddPrime and
     /// recalculated by PrimeHelper.RecalculateLimits.
     /// </summary>
-    public class LayerContainer
+    public partial class LayerContainer
     {
         public string sLayerName = string.Empty;
         public ArrayList oPrimes = new ArrayList();

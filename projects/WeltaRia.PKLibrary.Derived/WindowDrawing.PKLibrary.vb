@@ -1,0 +1,9 @@
+' The quadrants 264's WindowDrawing (piece 23) numbers a segment's ends by, in no part.
+Partial Public Class WindowDrawing
+
+    Public Const QUADRANT_I As Integer = 1
+    Public Const QUADRANT_II As Integer = 2
+    Public Const QUADRANT_III As Integer = 3
+    Public Const QUADRANT_IV As Integer = 4
+
+End Class

@@ -1,0 +1,77 @@
+Option Strict Off
+
+Imports System.Data
+Imports System.IO
+Imports WeltaRia
+Imports WeltaRia.Grille
+Imports ZALDETIA.Controls.RenderControl.Primes
+Imports Xunit
+
+''' <summary>
+''' The grille wizard's drawing (124's GrilleWizardDrawControl) of a window group whose unit has a
+''' pattern loaded through the class factory and laid out: the group draws its unit through PK
+''' library 220's WindowDrawing, which draws each of the pattern's bars.
+''' </summary>
+Public Class GrilleWizardDrawingTests
+
+    Private Shared ReadOnly BuildOutput As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin"))
+
+    ''' <summary>
+    ''' The PK library the unit runs in: library 220's class from the build output through the class
+    ''' factory, handed this library and its query cache (the unit's product tree node); no other library answers.
+    ''' </summary>
+    Private Class DrawingLibrary
+        Inherits AVSALibrary
+
+        Public Overrides Function RunFunction(ByVal FunctionName As String, ByVal ParamArray Parameters() As Object) As Object
+            Return Nothing
+        End Function
+
+        Public Overrides Function RunPKLibraryClassFunction(ByVal LibraryID As Integer, ByVal ClassName As String, ByVal FunctionName As String, ByVal ParamArray Parameters() As Object) As Object
+            If LibraryID <> 220 Then Return Nothing
+            Dim factory As New TelvoTia
+            factory.Initialize(False, Nothing, BuildOutput, "Company", BuildOutput, Nothing, CompiledPKDLLTypes.VBNET, Nothing, Nothing,
+                               -1, False, False, String.Empty, False, False, PKCacheLogLevels.None, False)
+            Dim drawing As AVSAObject = factory.GetObject("pklibrary", "220", ClassName, 0)
+            drawing.LibraryObject = Me
+            drawing.PropertyBag = PropertyBag
+            Return drawing.GetType().GetMethod(FunctionName).Invoke(drawing, Parameters)
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub TheWizardShowsEachBarOfTheLaidOutPatternAsTheWindowDrawingDrewIt()
+        Dim pattern = RectanglePatternTests.LoadPattern("1325", 20, 30)
+        pattern.ApplyLayout()
+        Dim tree As New DataTable
+        tree.Columns.Add("NAME")
+        tree.Columns.Add("PARENT", GetType(Integer))
+        tree.Rows.Add("Casement", 0)
+        Dim unit As AWindow = pattern.window
+        unit.LibraryObject = New DrawingLibrary With {.PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+        unit.PropertyBag = New Hashtable
+        unit.SubUnitName = "Unit"
+        unit.SeriesName = "Casement Series"
+        Dim group As New WindowGroup
+        Dim windowset As New Windowset With {.ParentWindowGroup = group, .Name = "Casement"}
+        Dim asSet As AWindowset = windowset
+        asSet.Width = 20
+        asSet.Height = 30
+        group.WindowSets.Add(windowset)
+        windowset.Windows.Add(unit)
+        unit.ParentWindowset = windowset
+
+        Dim control As New GrilleWizardDrawControl
+        control.Initialize(group)
+        control.Update()
+
+        ' Each bar is drawn as its outline, 3/4 wide about its centre line: the vertical bar at 10, the horizontal one at 15.
+        Dim shown = DirectCast(control.Controls(0), ZALDETIA.Controls.RenderControl.RenderControl).PrimeContainers
+        Dim bars = shown.Cast(Of PrimeContainer)().SelectMany(Function(c) c.oLayers.Cast(Of LayerContainer)()).Where(Function(l) l.sLayerName = "Grilles").ToList()
+        Assert.Equal(2, bars.Count)
+        Dim bounds = bars.Select(Function(l) l.oPrimes.Cast(Of DrawLine)().SelectMany(Function(d) {d.X1, d.X2})).Select(Function(xs) (Math.Round(xs.Min(), 3), Math.Round(xs.Max(), 3))).OrderBy(Function(b) b.Item2 - b.Item1).ToList()
+        Assert.Equal((9.625, 10.375), bounds(0))
+        Assert.Equal((0.0, 20.0), bounds(1))
+    End Sub
+
+End Class
