@@ -35,7 +35,8 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Equal(new[] { "L", "R", "L", "R" }, sites.Select(s => s.OnRight ? "R" : "L"));
             Assert.Equal(new AWindowset[] { left, left, right, right }, sites.Select(s => s.Windowset));
             Assert.Same(sites[3], current);
-            Assert.Equal(sites.Select(s => s.ID), pcs.Cast<PrimeContainer>().Select(pc => pc.ID));
+            // The group's drawing (a container a unit) comes first, then a marker a site.
+            Assert.Equal(sites.Select(s => s.ID), pcs.Cast<PrimeContainer>().Skip(pcs.Count - sites.Count).Select(pc => pc.ID));
             Assert.True(multiSelect);
             Assert.False(canSplitMull);
 
