@@ -13,11 +13,9 @@ namespace WeltaRia.PKLibrary
     /// </summary>
     public partial class NonCS_DrawingLogic
     {
-        /// <summary>A cross-section of the units: the unit it is cut through and its sub-unit types.</summary>
+        /// <summary>A cross-section of the units, as the cross-section steps hand it on.</summary>
         public class CrossSectionDetail
         {
-            public AWindow SourceWindow;
-            public List<SubUnitTypes> SubUnitTypes = new List<SubUnitTypes>();
         }
 
         /// <summary>Draws the unit into its prime container, as library 220's class is asked by the unit.</summary>
