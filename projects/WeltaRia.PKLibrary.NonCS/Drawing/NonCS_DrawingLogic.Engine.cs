@@ -18,11 +18,11 @@ namespace WeltaRia.PKLibrary
         {
         }
 
-        /// <summary>Draws the unit into its prime container, as library 220's class is asked by the unit.</summary>
+        /// <summary>Draws the unit afresh into its prime container, as library 220's class is asked by the unit.</summary>
         public virtual void WindowDrawMe(AWindow window)
         {
-            BeforeWindowDrawMe(window);
             window.oPC.ClearPrimes();
+            BeforeWindowDrawMe(window);
             if (ValidForDrawing(window))
             {
                 DrawingInformation info = new DrawingInformation { DrawUnit = true };
