@@ -14,6 +14,7 @@ namespace WeltaRia
         public bool ValidVersionForEDMLScriptReductionV2 { get; set; }
         public bool ValidVersionForModelGetChildModelsFunction { get; set; }
         public bool ValidVersionForStepsRules { get; set; }
+        public bool ValidVersionForLimitationsRules { get; set; }
         public bool ValidVersionForAnswerDisplayPropertyOverrides { get; set; }
         public System.Version StandardPKVersion { get; set; }
     }

@@ -16,6 +16,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         private class RulesInMemory : RealProxy
         {
             public readonly Dictionary<SimpleRuleTypes, RuleDefinitionList> Rules = new Dictionary<SimpleRuleTypes, RuleDefinitionList>();
+            public readonly Dictionary<int, string> Scripts = new Dictionary<int, string>();
 
             public RulesInMemory() : base(typeof(IEditorDataAccess)) { }
 
@@ -34,6 +35,8 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
                         RuleDefinitionList rules;
                         result = Rules.TryGetValue((SimpleRuleTypes)args[0], out rules) ? rules : new RuleDefinitionList();
                         break;
+                    case "GetPKLibraryScript": Scripts.TryGetValue((int)args[0], out string script); result = script; break;
+                    case "SavePKLibraryScript": Scripts[(int)args[1]] = (string)args[0]; break;
                     case "GetWindowQuestionOrder": case "GetWrappingQuestionOrder": case "GetGrilleAppQuestionOrder": result = 1; break;
                 }
                 return new ReturnMessage(result, args, args.Length, call.LogicalCallContext, call);
@@ -74,12 +77,18 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         /// </summary>
         private static WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering CompiledFilter(string script)
         {
+            return Compiled(FilterHead + script + "\nEnd Class\n");
+        }
+
+        private const string FilterHead = "Imports WeltaRia\nImports TormeVex\nImports WeltaRia.PKLibrary\nImports WeltaRia.PKLibrary.SharedLibrary\n"
+            + "Public Class GeneratedScript_WindowQuestionFiltering\n    Inherits NonCS_WindowQuestionFiltering\n";
+
+        private static WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering Compiled(string source)
+        {
             string configurators = Path.Combine(Path.GetDirectoryName(typeof(ZALDETIA.CreateNewPK.VBNETCompile).Assembly.Location), @"Configurators\PP\PP1");
             Directory.CreateDirectory(configurators);
             foreach (Assembly framework in new[] { typeof(object).Assembly, typeof(Uri).Assembly, typeof(Microsoft.VisualBasic.Strings).Assembly, typeof(System.Drawing.Color).Assembly, typeof(System.Data.DataTable).Assembly, typeof(System.Xml.XmlDocument).Assembly, typeof(Enumerable).Assembly })
                 File.Copy(framework.Location, Path.Combine(configurators, Path.GetFileName(framework.Location)), true);
-            string source = "Imports WeltaRia\nImports TormeVex\nImports WeltaRia.PKLibrary\nImports WeltaRia.PKLibrary.SharedLibrary\n"
-                + "Public Class GeneratedScript_WindowQuestionFiltering\n    Inherits NonCS_WindowQuestionFiltering\n" + script + "\nEnd Class\n";
             string project = "<Project><PropertyGroup><RootNamespace>PKSample</RootNamespace></PropertyGroup><ItemGroup>"
                 + string.Concat(new[] { "System.Drawing", "System.Data", "System.Xml", "System.Core", "WeltaRia.PKLibrary", "WeltaRia", "WeltaRia.Grille", "TormeVex", "WeltaRia.VSABase", "WeltaRia.Data", "ZALDETIA.Controls.RenderControl.Primes" }.Select(r => "<Reference Include=\"" + r + "\" />"))
                 + "</ItemGroup></Project>";
@@ -126,6 +135,46 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             var error = Assert.Throws<ApplicationException>(() => WindowFilterScript(rule));
 
             Assert.Contains("Rule ID = 5", error.Message);
+        }
+
+        /// <summary>The window filter entry (105) of a whole PK written by the orchestrator over its stored head; its earlier members give way to the new.</summary>
+        private static ScriptGenerator WindowFilterEntry(RulesInMemory data, List<string> messages)
+        {
+            var generator = new ScriptGenerator(new GenerateScriptOptions { GenerateWindowGrilleQAFilters = true }, (IEditorDataAccess)data.GetTransparentProxy());
+            generator.StatusMessage += (caller, args) => messages.Add(args.Message);
+            return generator;
+        }
+
+        [Fact]
+        public void TheOrchestratorWritesTheWindowFilterEntryOfAPKThatCompilesAndFilters()
+        {
+            var data = new RulesInMemory();
+            data.Rules[SimpleRuleTypes.WindowQAFilter] = new RuleDefinitionList { HideColonialWhereWhite() };
+            data.Scripts[105] = FilterHead.Replace("\n", "\r") + "    Public Sub EarlierRun()\n    End Sub\nEnd Class\n";
+            var messages = new List<string>();
+
+            Assert.True(WindowFilterEntry(data, messages).GenerateScript(null), string.Join(Environment.NewLine, messages));
+            var filter = Compiled(data.Scripts[105]);
+            WeltaRia.AWindow white = Unit("White"), bronze = Unit("Bronze");
+            filter.WindowQuestionFiltering(white);
+            filter.WindowQuestionFiltering(bronze);
+
+            Assert.False(white.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+            Assert.True(bronze.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+            Assert.DoesNotContain("EarlierRun", data.Scripts[105]);
+            Assert.Contains("Public Overrides Sub GrilleAppQuestionFiltering", data.Scripts[105]);
+        }
+
+        [Fact]
+        public void TheOrchestratorReportsAnEmptyLibraryEntryAndSavesNothing()
+        {
+            var data = new RulesInMemory();
+            var messages = new List<string>();
+
+            Assert.False(WindowFilterEntry(data, messages).GenerateScript(null));
+
+            Assert.Contains("The Script field is empty for the PKLibrary ID 105", messages);
+            Assert.Empty(data.Scripts);
         }
     }
 }

@@ -12,7 +12,7 @@ using System.Text;
 
 namespace WeltaRiaEditor.PKScriptGenerator
 {
-    class PricingScriptGenerator : SimpleRuleScriptGenerator
+    partial class PricingScriptGenerator : SimpleRuleScriptGenerator
     {
         // Some price mods, variables, and properties have special names which I use repeatedly in the code for this class. I keep a constant
         // name for each of those names here, rather than scattering string constants throughout the code. This lets me change the names
@@ -148,7 +148,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
             sbFunctionHeaderScript.AppendLine(m_sIndent + "Public Function " + sMethodName + "() As Integer");
             IncreaseIndent();
-            RuleDefinitionList rules = _dataAccess.GetFullRules(SimpleRuleTypes.SwitchPriceBook, pbook.ID, -1);
+            RuleDefinitionList rules = _dataAccess.GetFullRules(SimpleRuleTypes.SwitchPriceBook, pbook.ID, -1, null);
             // Rules are generated into a separate builder before the header. Generation is what
             // sets the Used flags, which the header reads to decide which props to declare.
             PreprocessRules(rules);
@@ -529,7 +529,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 // Clear replaces the shared variables, so Used flags from the choose-book pass do
                 // not leak into this one.
                 Clear("PB" + pbook.sID);
-                RuleSupportRecords recordsPricingMods = _dataAccess.GetRuleSupportRecords(SimpleRuleTypes.Pricing, pbook.ID);
+                RuleSupportRecords recordsPricingMods = _dataAccess.GetRuleSupportRecords(SimpleRuleTypes.Pricing, pbook.ID, null);
                 RuleDefinitionList lMods = _dataAccess.GetFullRules(SimpleRuleTypes.Pricing, pbook.ID, -1, recordsPricingMods);
                 // Attaching the price mods, calculations and lookup tables to the rules lets the
                 // action generators read them directly from each rule.

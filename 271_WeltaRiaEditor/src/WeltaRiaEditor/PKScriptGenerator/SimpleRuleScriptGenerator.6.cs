@@ -127,8 +127,8 @@ namespace WeltaRiaEditor.PKScriptGenerator
         /// window set and group are all derived from SourceWindow.
         /// </summary>
         protected void SetWrapGAppFromWindow(StringBuilder sbTop, bool ApplyToRule, 
-            Version oStandardPKVersion, string requiredPKVersionToLogHistory, 
-            List<string> configsToCheckToLogHistory)
+            Version oStandardPKVersion, string requiredPKVersionToLogHistory = "", 
+            List<string> configsToCheckToLogHistory = null)
         {
             sbTop.AppendLine(m_sIndent + "Dim oWindow As AWindow = Nothing");
             sbTop.AppendLine(m_sIndent + "Dim oWrap As AVSAWrapping = Nothing");
