@@ -321,7 +321,7 @@ MessageBoxButtons.YesNo))
             //#235 - integration - Checking if the Rule is valid
             try
             {
-                bool ok = newLock.ProcessLock(_editorAppObject.DataAccess, null, ZalnoTix.RuleBuilder.UI.Strings.RuleLocked);
+                bool ok = newLock.ProcessLock(_editorAppObject.DataAccess, null, WeltaRiaEditor.RuleBuilder.UI.Strings.RuleLocked);
                 RuleDefinition ruleToEdit = _editorAppObject.DataAccess.GetFullRule(System.Convert.ToInt32(row.Cells["RulesID"].Value),
                                 null);
                 CoreRoutines.RuleValidationDataAccessWrapper wrapper = new CoreRoutines.RuleValidationDataAccessWrapper(_editorAppObject.DataAccess);
@@ -333,7 +333,7 @@ MessageBoxButtons.YesNo))
                 // Validation errors are only shown. The rule still opens for editing afterwards.
                 if (CoreRoutines.IsRuleValid(ruleToEdit, out errors, wrapper) == false)
                 {
-                    string errorString = ZalnoTix.RuleBuilder.UI.Strings.RuleErrors + Environment.NewLine;
+                    string errorString = WeltaRiaEditor.RuleBuilder.UI.Strings.RuleErrors + Environment.NewLine;
 
                     foreach (string error in errors)
                     {

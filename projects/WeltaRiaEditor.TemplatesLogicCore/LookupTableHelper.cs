@@ -103,6 +103,48 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             }
         }
 
+        /// <summary>
+        /// The BOM Generator's replace in one standard value BOM rule: when the rule's BOM value is the
+        /// text sought (or holds it, includePartialMatches), it becomes the replacement, as the lookup
+        /// tables' replace sets a matching value; the rule's description is made again, the rule saved
+        /// and the change logged. newDescription is that description; false when nothing matched.
+        /// </summary>
+        public static bool DoReplaceForSingleBomValueRule(IEditorDataAccess dataAccess, PKChangeControl changeControl, int ruleID,
+            out string newDescription, string findValue, string replaceValue, bool includePartialMatches)
+        {
+            newDescription = null;
+            RuleDefinition rule = dataAccess.GetFullRule(ruleID, null);
+            BOMRuleAction action = rule.ActionInformation as BOMRuleAction;
+            if (action == null || action.StandardValue == null
+                || !(includePartialMatches ? action.StandardValue.Contains(findValue) : action.StandardValue == findValue))
+            {
+                return false;
+            }
+            string oldDescription = rule.Description;
+            action.StandardValue = replaceValue;
+            CoreRoutines.SetRuleDescription(rule, new GenerateDescriptionsContextInformation(dataAccess));
+            dataAccess.SaveRule(rule);
+            RuleListDetails ruleList = dataAccess.GetRuleListDetails(rule.RuleListID.Value);
+            changeControl?.SaveRuleModifiedChange(oldDescription, rule.GroupName, rule, ruleList.BomTargetID, ruleList.BomTargetName);
+            newDescription = rule.Description;
+            return true;
+        }
+
+        /// <summary>
+        /// The BOM Generator's replace in one BOM lookup table's attribute values (the data access's
+        /// update); the change is logged when a value changed.
+        /// </summary>
+        public static bool DoReplaceForSingleBomLookupTable(IEditorDataAccess dataAccess, PKChangeControl changeControl, int lookupTableID,
+            string tableName, string findValue, string replaceValue, bool includePartialMatches)
+        {
+            if (!dataAccess.UpdateAttributeValuesForBOMLookupTable(lookupTableID, findValue, replaceValue, includePartialMatches))
+            {
+                return false;
+            }
+            changeControl?.SaveBOMLookupChange(new RuleLookup { ID = lookupTableID, Name = tableName }, ChangeControlObjectTypes.BOMLookup, ChangeControlActions.Alter);
+            return true;
+        }
+
         private static bool SameColumns(RuleLookupColumnList saved, RuleLookupColumnList edited)
         {
             RuleLookupColumn[] savedColumns = (saved ?? new RuleLookupColumnList()).OrderBy(column => column.ColumnOrder).ToArray();
