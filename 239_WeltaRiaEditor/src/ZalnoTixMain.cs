@@ -2,7 +2,7 @@ using System;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using TormeVex;
-using WeltaRia.PKToolsConfig;
+using static WeltaRia.PKToolsConfig;
 using ZALDETIA.Splash;
 using WeltaRia.PKToolsStart;
 

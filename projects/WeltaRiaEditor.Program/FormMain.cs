@@ -1,0 +1,503 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Threading.Tasks;
+using System.Windows.Forms;
+using TormeVex.Brands;
+using TormeVex.Credentials;
+using WeltaRiaEditor.ClientDiscounts;
+using WeltaRiaEditor.Parts;
+using WeltaRiaEditor.ProductGroups;
+using ZALDETIA.ApplicationObject;
+
+namespace WeltaRiaEditor
+{
+    /// <summary>
+    /// The PK Tools Editor's main window (its designer is 239's; the constructor, the load and the
+    /// handlers are in no part): the brand's window sets and windows, and the menus that open the
+    /// editor's screens over the editor's app object. A menu item whose screen no part holds says
+    /// so (README, "WeltaRiaEditor.Program").
+    /// </summary>
+    public partial class FormMain : Form
+    {
+        private readonly PKToolsConfig m_oConfig;
+        private readonly clsApplicationObject m_oAppObject;
+        private EditorAppObject m_oEditorAppObject;
+
+        private System.Windows.Forms.ListBox lstWindowSets;
+        private System.Windows.Forms.ListBox lstWindows;
+        private System.Windows.Forms.Button butDone;
+        private System.Windows.Forms.MenuStrip mainMenu1;
+        private System.Windows.Forms.ToolStripMenuItem mnuFile;
+        private System.Windows.Forms.ToolStripMenuItem mnuEditorSettings;
+        private System.Windows.Forms.ToolStripMenuItem mnuExit;
+        private System.Windows.Forms.ToolStripMenuItem mnuSettings;
+        private System.Windows.Forms.ToolStripMenuItem mnuSettingsAlternateDescriptions;
+        private System.Windows.Forms.ToolStripMenuItem mnuAttributes;
+        private System.Windows.Forms.ToolStripMenuItem mnuBrands;
+        private System.Windows.Forms.ToolStripMenuItem toolStripMenuItemClientGroupings;
+        private System.Windows.Forms.ToolStripMenuItem mnuCommon;
+        private System.Windows.Forms.ToolStripMenuItem tsmnuSetupConformanceRules;
+        private System.Windows.Forms.ToolStripMenuItem mnuConformanceTemplates;
+        private System.Windows.Forms.ToolStripMenuItem mnuDimensionAttributes;
+        private System.Windows.Forms.ToolStripMenuItem mnuDiscountingSubmenu;
+        private System.Windows.Forms.ToolStripMenuItem mnuClientDiscounts;
+        private System.Windows.Forms.ToolStripMenuItem mnuEditDiscounts;
+        private System.Windows.Forms.ToolStripMenuItem mnuEditPresetDiscounts;
+        private System.Windows.Forms.ToolStripMenuItem mnuEDIIntegration;
+        private System.Windows.Forms.ToolStripMenuItem menuItemEmailQueue;
+        private System.Windows.Forms.ToolStripMenuItem mnuGlobalChangesSubmenu;
+        private System.Windows.Forms.ToolStripMenuItem mnuGlobalChanges;
+        private System.Windows.Forms.ToolStripMenuItem mnuGCXml;
+        private System.Windows.Forms.ToolStripMenuItem menuItemGCS;
+        private System.Windows.Forms.ToolStripMenuItem menuItemGlobalSystemSettings;
+        private System.Windows.Forms.ToolStripMenuItem menuItemGrilles;
+        private System.Windows.Forms.ToolStripMenuItem menuItemGrilleApps;
+        private System.Windows.Forms.ToolStripMenuItem menuItemGrillePatterns;
+        private System.Windows.Forms.ToolStripMenuItem menuItemGrillesGeneral;
+        private System.Windows.Forms.ToolStripMenuItem toolStripMenuItemImportMapping;
+        private System.Windows.Forms.ToolStripMenuItem menuItemLeadTimeCodes;
+        private System.Windows.Forms.ToolStripMenuItem menuItemLibraryMenu;
+        private System.Windows.Forms.ToolStripMenuItem menuItemLibrary;
+        private System.Windows.Forms.ToolStripMenuItem menuItemPKLibrary;
+        private System.Windows.Forms.ToolStripMenuItem menuItemManageTree;
+        private System.Windows.Forms.ToolStripMenuItem mnuSettingsManufacturerBrands;
+        private System.Windows.Forms.ToolStripMenuItem mnuSettingsNomenclature;
+        private System.Windows.Forms.ToolStripMenuItem menuItemNonConfiguredParts;
+        private System.Windows.Forms.ToolStripMenuItem tsmnuMeasurementType;
+        private System.Windows.Forms.ToolStripMenuItem menuItemQuickCodes;
+        private System.Windows.Forms.ToolStripMenuItem menuItemParametrics;
+        private System.Windows.Forms.ToolStripMenuItem menuItemParts;
+        private System.Windows.Forms.ToolStripMenuItem menuItemEditParts;
+        private System.Windows.Forms.ToolStripMenuItem menuItemPartEditBrands;
+        private System.Windows.Forms.ToolStripMenuItem menuItemRebuildPartTree;
+        private System.Windows.Forms.ToolStripMenuItem menuItemPartsTreeMapping;
+        private System.Windows.Forms.ToolStripMenuItem menuItemClientToBrandMapping;
+        private System.Windows.Forms.ToolStripMenuItem clientGroupingToPartBrandMappingToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem mnuPKBrandToPartsMapping;
+        private System.Windows.Forms.ToolStripMenuItem partClientGroupingsToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem mnuPreferencesOptions;
+        private System.Windows.Forms.ToolStripMenuItem mnuPreferences;
+        private System.Windows.Forms.ToolStripMenuItem mnuPreferencesXml;
+        private System.Windows.Forms.ToolStripMenuItem menuItemPriceBooks;
+        private System.Windows.Forms.ToolStripMenuItem mnuSettingsPricing;
+        private System.Windows.Forms.ToolStripMenuItem menuItemPricingNonDimensions;
+        private System.Windows.Forms.ToolStripMenuItem menuItemPricingDimensions;
+        private System.Windows.Forms.ToolStripMenuItem menuItemPricingAttributes;
+        private System.Windows.Forms.ToolStripMenuItem mnuPricingProfilesManagement;
+        private System.Windows.Forms.ToolStripMenuItem mnuItmProductGroups;
+        private System.Windows.Forms.ToolStripMenuItem menuQuestionExtraFields;
+        private System.Windows.Forms.ToolStripMenuItem menuItemQuestionGroup;
+        private System.Windows.Forms.ToolStripMenuItem mnuSettingsRoom;
+        private System.Windows.Forms.ToolStripMenuItem setLocalDBPasswordToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem menuItemSetupCharges;
+        private System.Windows.Forms.ToolStripMenuItem menuItemMaintainSetupCharges;
+        private System.Windows.Forms.ToolStripMenuItem menuItemCreateFileSetupCharges;
+        private System.Windows.Forms.ToolStripMenuItem menuItemCreateFileCopyClipboardSetupCharges;
+        private System.Windows.Forms.ToolStripMenuItem menuItemCreateFileSaveFileSetupCharges;
+        private System.Windows.Forms.ToolStripMenuItem menuItemTokenNodes;
+        private System.Windows.Forms.ToolStripMenuItem toolStripMenuItemTouchQuote;
+        private System.Windows.Forms.ToolStripMenuItem productsToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem menuItemTransformation;
+        private System.Windows.Forms.ToolStripMenuItem menuItemTransformationWindowSets;
+        private System.Windows.Forms.ToolStripMenuItem menuItemWrappings;
+        private System.Windows.Forms.ToolStripMenuItem menuItemWindowGroup;
+        private System.Windows.Forms.ToolStripMenuItem mnuTools;
+        private System.Windows.Forms.ToolStripMenuItem menuItemCompileAll;
+        private System.Windows.Forms.ToolStripMenuItem menuItemImport;
+        private System.Windows.Forms.ToolStripMenuItem menuItemExport;
+        private System.Windows.Forms.ToolStripMenuItem mnuItmMoveAttrToWSIDToWID;
+        private System.Windows.Forms.ToolStripMenuItem menuItemSourceCodeMangement;
+        private System.Windows.Forms.ToolStripMenuItem menuItemGenScript;
+        private System.Windows.Forms.ToolStripMenuItem mnuTranslator;
+        private System.Windows.Forms.ToolStripMenuItem mnuToolsImportTrackPoint;
+        private System.Windows.Forms.ToolStripMenuItem compileAndTestToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem mnuRunConformanceRules;
+        private System.Windows.Forms.ToolStripMenuItem mnuViewConformanceRuleResults;
+        private System.Windows.Forms.ToolStripMenuItem mnuChangeControlComments;
+        private System.Windows.Forms.ToolStripMenuItem mnuImageViewer;
+        private System.Windows.Forms.ToolStripMenuItem mnuToolsGenerateDiscountCodes;
+        private System.Windows.Forms.ToolStripMenuItem mnuToolsGenerateDiscountCodesForSeries;
+        private System.Windows.Forms.ToolStripMenuItem mnuToolsGenerateDiscountCodesForPriceMods;
+        private System.Windows.Forms.ToolStripMenuItem mnuToolsGenerateDiscountCodesForProfileSeries;
+        private System.Windows.Forms.ToolStripMenuItem mnuToolsGenerateDiscountCodesForProfileCategories;
+        private System.Windows.Forms.ToolStripMenuItem mnuExternalToolsMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem miRunTestHarness;
+        private System.Windows.Forms.ToolStripMenuItem miRunCreateLocal;
+        private System.Windows.Forms.ToolStripMenuItem miRunBomGen;
+        private System.Windows.Forms.ToolStripMenuItem miRunEDMLDesigner;
+        private System.Windows.Forms.ToolStripSeparator miExtToolsSeparator1;
+        private System.Windows.Forms.ToolStripMenuItem mnuManageExternalToolsMenuItem;
+        private System.Windows.Forms.ToolStripSeparator miExtToolsSeparator2;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplates;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesDefintions;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesDimensionCallSizes;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesDimensionCallSizeGroups;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesDimensionCallSizeGridHeaders;
+        private System.Windows.Forms.ToolStripMenuItem menuTemplatesDoorModels;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesDrawing;
+        private System.Windows.Forms.ToolStripMenuItem mmuSimpleDrawingRules;
+        private System.Windows.Forms.ToolStripMenuItem mnuDrawingParameterLookups;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesEntryDoor;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesEntryDoorSetup;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesEntryDoorGroups;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesEntryDoorSetupCallSizeGroups;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesEntryDoorSetupQuestions;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesEntryDoorGlassDefinitions;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesEntryDoorSlabDefinitions;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesEntryDoorOffsets;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesGrilles;
+        private System.Windows.Forms.ToolStripMenuItem mnuTempaltesLimitations;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplateMulls;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesMullAssignment;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesMullValues;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesMullOptions;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesMullQuestions;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesExtensibleMullQuestions;
+        private System.Windows.Forms.ToolStripMenuItem lookupsToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesLookupTemplate;
+        private System.Windows.Forms.ToolStripMenuItem customCalculationsToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesLooksTemplate;
+        private System.Windows.Forms.ToolStripMenuItem mnuLooksSetup;
+        private System.Windows.Forms.ToolStripMenuItem mnuSizeRecommendationAwardsSetup;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesPerformanceNFRC;
+        private System.Windows.Forms.ToolStripMenuItem mnuNFRCGroups;
+        private System.Windows.Forms.ToolStripMenuItem mnuImportNFRCData;
+        private System.Windows.Forms.ToolStripMenuItem mnuReprocessNFRCData;
+        private System.Windows.Forms.ToolStripMenuItem manageNFRCDataToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem mnuNFRCConfiguration;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesPricing;
+        private System.Windows.Forms.ToolStripMenuItem productListToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem productListsToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem productListQAMappingToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem productListQuestionsToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem productListTilesToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplateProductTree;
+        private System.Windows.Forms.ToolStripMenuItem productTreeToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem productFilteringToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem marketingTextToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesQuestions;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplateRules;
+        private System.Windows.Forms.ToolStripMenuItem mnuAnswerDisplayPropertyOverrides;
+        private System.Windows.Forms.ToolStripMenuItem mnuBomRules;
+        private System.Windows.Forms.ToolStripMenuItem mnuDrawingRules;
+        private System.Windows.Forms.ToolStripMenuItem parametricDrawingsToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem switchParametricToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem detailDrawingsToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem mnuEntryDoorRules;
+        private System.Windows.Forms.ToolStripMenuItem mnuGrilleAppPatternFilterRules;
+        private System.Windows.Forms.ToolStripMenuItem mnuLimitationRules;
+        private System.Windows.Forms.ToolStripMenuItem mnuNFRC;
+        private System.Windows.Forms.ToolStripMenuItem mnuPricingRules;
+        private System.Windows.Forms.ToolStripMenuItem mnuQnADefaultingRules;
+        private System.Windows.Forms.ToolStripMenuItem mnuQnAFilteringRules;
+        private System.Windows.Forms.ToolStripMenuItem mnuQnASettingRules;
+        private System.Windows.Forms.ToolStripMenuItem mnuStepsRules;
+        private System.Windows.Forms.ToolStripMenuItem mnuWindowTransformRules;
+        private System.Windows.Forms.ToolStripMenuItem mnuTemplatesStacking;
+        private System.Windows.Forms.ToolStripMenuItem mnuStackingRelationships;
+        private System.Windows.Forms.ToolStripMenuItem mnuStackingBreakout;
+        private System.Windows.Forms.ToolStripMenuItem mnuRecalculateStandardStackingBreakout;
+        private System.Windows.Forms.ToolStripMenuItem stepsToolStripMenuItem;
+        private System.Windows.Forms.ToolStripMenuItem mnuViewChangesHistory;
+        private System.Windows.Forms.ToolStripMenuItem miHelp;
+        private System.Windows.Forms.ToolStripMenuItem miAbout;
+        private System.Windows.Forms.GroupBox groupBoxWindowSets;
+        private System.Windows.Forms.ToolStrip tsWindowSets;
+        private System.Windows.Forms.ToolStripButton tsbtnAddWindowSet;
+        private System.Windows.Forms.ToolStripButton tsbtnEditWindowSet;
+        private System.Windows.Forms.ToolStripButton tsbtnDeleteWindowSet;
+        private System.Windows.Forms.ToolStripButton tsbtnCopyWindowSet;
+        private System.Windows.Forms.GroupBox groupBoxWindows;
+        private System.Windows.Forms.ToolStrip tsWindows;
+        private System.Windows.Forms.ToolStripButton tsbtnAddWindow;
+        private System.Windows.Forms.ToolStripButton tsbtnEditWindow;
+        private System.Windows.Forms.ToolStripButton tsbtnDeleteWindow;
+        private System.Windows.Forms.ToolStripButton tsbtnCopyWindow;
+        private System.Windows.Forms.StatusBar sBarMain;
+        private System.Windows.Forms.StatusBarPanel bPnlUserName;
+        private System.Windows.Forms.StatusBarPanel bPnlCurrentDB;
+        private System.Windows.Forms.StatusBarPanel bPnlCurrentSourcePath;
+        private System.Windows.Forms.Button btnMapWSIDsToWIDs;
+        private System.Windows.Forms.ComboBox cboBrandFilter;
+        private System.Windows.Forms.Label lblBrandFilter;
+        private System.Windows.Forms.Panel pnlCenter;
+        private System.Windows.Forms.SplitContainer splitContainerWindowSetsAndWindows;
+        private System.Windows.Forms.TableLayoutPanel pnlTop;
+        private System.Windows.Forms.Panel pnlBottom;
+        private System.Windows.Forms.ToolStripMenuItem productListTileOrderToolStripMenuItem;
+
+        /// <summary>The main window over the signed-in user and the tool's configuration, as Main hands them.</summary>
+        public FormMain(PKToolsConfig config, clsApplicationObject appObject)
+        {
+            m_oConfig = config;
+            m_oAppObject = appObject;
+            InitializeComponent();
+        }
+
+        /// <summary>
+        /// The editor's app object over the user, the client's icon and the tool's configuration,
+        /// made at its first use (it opens the catalog database); a failure is thrown to the caller
+        /// each time until it is made.
+        /// </summary>
+        private EditorAppObject AppObject
+        {
+            get { return m_oEditorAppObject ?? (m_oEditorAppObject = EditorAppObject.Instance(m_oAppObject.User, m_oAppObject.AppConfig.ApplicationIconActual, m_oConfig)); }
+        }
+
+        /// <summary>
+        /// Makes the editor's app object, shows the user and database, then reads the brands (the
+        /// default brand first, filtered by the user's brands where configured) into the brand
+        /// filter, whose first brand loads the window sets; a failure is shown and the window stays
+        /// with its lists empty.
+        /// </summary>
+        private void FormMain_Load(object sender, EventArgs e)
+        {
+            bPnlUserName.Text = m_oAppObject.User.UserName;
+            bPnlCurrentDB.Text = m_oConfig.ParadigmPlusDBName;
+            try
+            {
+                if (AppObject.AppIcon != null)
+                    Icon = AppObject.AppIcon;
+                BrandList brands = new BrandList();
+                Brand defaultBrand = BrandsHelper.GetDefaultBrand(m_oConfig.ParadigmPlusDBName);
+                defaultBrand.SqlConnectionString = m_oConfig.ParadigmPlusConnectionString;
+                brands.Add(defaultBrand);
+                brands.AddRange(BrandsHelper.GetBrands(m_oConfig.ParadigmPlusConnectionString, true, BrandStatus.Active, null, false, null));
+                if (m_oConfig.EnableBrands && m_oConfig.EnableBrandFiltering)
+                    brands.FilterBrands(m_oAppObject.User.BrandIDs);
+                AppObject.Brands = brands;
+                cboBrandFilter.Items.AddRange(brands.ToArray());
+                cboBrandFilter.SelectedIndex = 0;
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(this, ex.Message, Strings.ApplicationName);
+            }
+        }
+
+        /// <summary>The chosen brand becomes the editor's, and its window sets and windows are listed.</summary>
+        private void cboBrandFilter_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            try
+            {
+                AppObject.SetBrandInformation((Brand)cboBrandFilter.SelectedItem);
+                LoadWindowSets();
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(this, ex.Message, Strings.ApplicationName);
+            }
+        }
+
+        private void LoadWindowSets()
+        {
+            lstWindowSets.DataSource = AppObject.DataAccess.GetAllWindowSets(false);
+            lstWindows.DataSource = AppObject.DataAccess.GetAllWindows(false);
+        }
+
+        private void FormMain_FormClosing(object sender, FormClosingEventArgs e)
+        {
+            m_oEditorAppObject?.Dispose();
+        }
+
+        /// <summary>Shows a screen as a dialog over the main window; an error it meets is shown.</summary>
+        private void ShowScreen(Func<Form> create)
+        {
+            try
+            {
+                using (Form screen = create())
+                    screen.ShowDialog(this);
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(ex.Message, Strings.ApplicationName);
+            }
+        }
+
+        /// <summary>The one message of a menu item whose screen no part holds.</summary>
+        private void ScreenNotAvailable(object sender)
+        {
+            string name = sender is ToolStripItem item ? item.Text : ((Control)sender).Text;
+            MessageBox.Show(this, string.Format(Strings.ScreenNotAvailable, name), Strings.ApplicationName);
+        }
+
+        /// <summary>
+        /// Starts another PK tool from the client folder and hands it the user's credentials through
+        /// the credentials pipe its start reads.
+        /// </summary>
+        private void RunTool(string exeName)
+        {
+            string path = Path.Combine(m_oConfig.ApplicationPath, exeName);
+            if (!File.Exists(path))
+            {
+                MessageBox.Show(this, string.Format(Strings.ToolNotFound, exeName), Strings.ApplicationName);
+                return;
+            }
+            string serverID = Guid.NewGuid().ToString("N");
+            UserInfo credentials = new UserInfo { UserName = m_oAppObject.User.UserName, Password = m_oAppObject.User.Password };
+            Task.Run(() => new NamedPipesCredentialsExchangeServer().WriteData(serverID, credentials, 60000));
+            Process.Start(path, NamedPipesCredentialsExchangeServer.CommandLineParamName + serverID);
+        }
+
+        private void OpenPopulateWSIDToWID()
+        {
+            ShowScreen(() =>
+            {
+                frmPopulateWSIDToWIDFromAttr screen = new frmPopulateWSIDToWIDFromAttr();
+                screen.Initialize(AppObject);
+                return screen;
+            });
+        }
+
+        private void DeleteSelectedWindowSet()
+        {
+            WindowSet windowSet = lstWindowSets.SelectedItem as WindowSet;
+            if (windowSet == null || MessageBox.Show(this, string.Format(Strings.ConfirmDeleteWindowSet, windowSet), Strings.ApplicationName, MessageBoxButtons.YesNo) != DialogResult.Yes)
+                return;
+            try
+            {
+                AppObject.DataAccess.DeleteWindowSet(windowSet.WindowSetID);
+                LoadWindowSets();
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(this, ex.Message, Strings.ApplicationName);
+            }
+        }
+
+        private void btnMapWSIDsToWIDs_Click(object sender, EventArgs e) { OpenPopulateWSIDToWID(); }
+        private void clientGroupingToPartBrandMappingToolStripMenuItem_Click(object sender, EventArgs e) { ShowScreen(() => new ClientToBrandMappingForm(m_oConfig.PartsConnectionString, m_oConfig.BraberenConnectionString, false)); }
+        private void compileAndTestToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void customCalculationsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void ManageExternalToolsMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void marketingTextToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemClientToBrandMapping_Click(object sender, EventArgs e) { ShowScreen(() => new ClientToBrandMappingForm(m_oConfig.PartsConnectionString, m_oConfig.BraberenConnectionString, true)); }
+        private void menuItemCompileAll_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemCreateFileCopyClipboardSetupCharges_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemCreateFileSaveFileSetupCharges_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemEditParts_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemEmailQueue_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemExport_Click(object sender, EventArgs e) { ShowScreen(() => new frmExport(m_oConfig.PPlusConnectionString)); }
+        private void menuItemGCS_Click(object sender, EventArgs e) { ShowScreen(() => new frmGlobalChangesSeries(AppObject, m_oConfig.UseProductGroupDates)); }
+        private void menuItemGenScript_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemGlobalSystemSettings_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemGrilleApps_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemGrillePatterns_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemGrillesGeneral_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemImport_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemLeadTimeCodes_Click(object sender, EventArgs e) { ShowScreen(() => new LeadTimeCodes(AppObject)); }
+        private void menuItemLibrary_Click(object sender, EventArgs e) { ShowScreen(() => new frmLibrary(AppObject)); }
+        private void menuItemMaintainSetupCharges_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemManageTree_Click(object sender, EventArgs e) { ShowScreen(() => new frmTreeManage(AppObject)); }
+        private void menuItemNonConfiguredParts_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemParametrics_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemPartEditBrands_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemPartsTreeMapping_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemPKLibrary_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemPriceBooks_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemPricingAttributes_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemPricingDimensions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemPricingNonDimensions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemQuestionGroup_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemQuickCodes_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemRebuildPartTree_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemSourceCodeMangement_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemTokenNodes_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemTransformationWindowSets_Click(object sender, EventArgs e) { ShowScreen(() => new TransWindowsetMapping()); }
+        private void menuItemWindowGroup_Click(object sender, EventArgs e) { ShowScreen(() => new frmWindowGroup(AppObject)); }
+        private void menuItemWrappings_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuQuestionExtraFields_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuTemplatesDoorModels_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void miAbout_Click(object sender, EventArgs e) { MessageBox.Show(this, Strings.ApplicationName + " " + Application.ProductVersion, Strings.ApplicationName); }
+        private void miRunBomGen_Click(object sender, EventArgs e) { RunTool("BOM Generator.exe"); }
+        private void miRunCreateLocal_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void miRunEDMLDesigner_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void miRunTestHarness_Click(object sender, EventArgs e) { RunTool("PKTestHarness.exe"); }
+        private void mmuSimpleDrawingRules_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuAttributes_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuBrands_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuChangeControlComments_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuClientDiscounts_Click(object sender, EventArgs e) { ShowScreen(() => new Discounts(AppObject)); }
+        private void mnuCommon_Click(object sender, EventArgs e) { ShowScreen(() => new frmCommon(AppObject, AppObject.UserID, AppObject.SourceCodeHelper)); }
+        private void mnuConformanceTemplates_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuDimensionAttributes_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuDrawingParameterLookups_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuEDIIntegration_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuEditDiscounts_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuEditorSettings_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuEditPresetDiscounts_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuEditRulesForRuleType_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuExit_Click(object sender, EventArgs e) { Close(); }
+        private void mnuGCXml_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuGlobalChanges_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuImageViewer_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuItmMoveAttrToWSIDToWID_Click(object sender, EventArgs e) { OpenPopulateWSIDToWID(); }
+        private void mnuItmProductGroups_Click(object sender, EventArgs e) { ShowScreen(() => new FormMaintainProductGroups(AppObject)); }
+        private void mnuLooksSetup_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuNFRCMenu_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuPKBrandToPartsMapping_Click(object sender, EventArgs e) { ShowScreen(() => new PartBrandMappingForm(AppObject)); }
+        private void mnuPreferences_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuPreferencesXml_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuPricingProfilesManagement_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuRunConformanceRules_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuSettingsAlternateDescriptions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuSettingsManufacturerBrands_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuSettingsNomenclature_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuSettingsRoom_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuSizeRecommendationAwardsSetup_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuStackingProcess_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTempaltesLimitations_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesDefintions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesDimensionCallSizeGridHeaders_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesDimensionCallSizeGroups_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesEntryDoorGlassDefinitions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesEntryDoorGroups_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesEntryDoorOffsets_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesEntryDoorSetupCallSizeGroups_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesEntryDoorSetupQuestions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesEntryDoorSlabDefinitions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void MnuTemplatesExtensibleMullQuestions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesGrilles_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesLookupTemplate_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesMullAssignment_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void MnuTemplatesMullOptions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void MnuTemplatesMullQuestions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void MnuTemplatesMullValues_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesPricing_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesQuestions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuToolsGenerateDiscountCodesForPriceMods_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuToolsGenerateDiscountCodesForProfileCategories_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuToolsGenerateDiscountCodesForProfileSeries_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuToolsGenerateDiscountCodesForSeries_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuToolsImportTrackPoint_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTranslator_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuViewChangesHistory_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuViewConformanceRuleResults_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void parametricDrawingsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void partClientGroupingsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void productFilteringToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void productListQAMappingToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void productListQuestionsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void productListsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void productListTileOrderToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void productListTilesToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void productsToolStripMenuItem_Click(object sender, EventArgs e) { ShowScreen(() => new FormTouchquoteProducts(Icon, AppObject)); }
+        private void productTreeToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void setLocalDBPasswordToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void stepsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void switchParametricToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void toolStripMenuItemClientGroupings_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void toolStripMenuItemImportMapping_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsbtnAddWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsbtnAddWindowSet_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsbtnCopyWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsbtnCopyWindowSets_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsbtnDeleteWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsbtnDeleteWindowset_Click(object sender, EventArgs e) { DeleteSelectedWindowSet(); }
+        private void tsbtnEditWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsbtnEditWindowset_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsmnuMeasurementType_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsmnuSetupConformanceRules_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+    }
+}

@@ -1,0 +1,3 @@
+// Namespaces that 239's start imports and that no built project declares: nothing is taken from them.
+namespace ZALDETIA.Splash { }
+namespace WeltaRia.PKToolsStart { }

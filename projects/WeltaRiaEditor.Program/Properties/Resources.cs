@@ -1,0 +1,18 @@
+using System.Drawing;
+
+namespace WeltaRiaEditor.Properties
+{
+    /// <summary>
+    /// The window set and window toolbar images FormMain's designer reads (no part holds them):
+    /// each a blank placeholder of the toolbar's size.
+    /// </summary>
+    internal static class Resources
+    {
+        private static Bitmap Blank() { return new Bitmap(16, 16); }
+
+        internal static Bitmap XPCopy { get { return Blank(); } }
+        internal static Bitmap XPDelete { get { return Blank(); } }
+        internal static Bitmap XPEdit { get { return Blank(); } }
+        internal static Bitmap XPNew { get { return Blank(); } }
+    }
+}

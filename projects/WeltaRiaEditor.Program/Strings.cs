@@ -1,0 +1,19 @@
+namespace WeltaRiaEditor
+{
+    /// <summary>
+    /// The editor program's own texts: what 239's start hands to PKToolsStartupHelper and what
+    /// FormMain says (the editor screens' Strings is internal to them). No part holds their wording.
+    /// </summary>
+    internal static class Strings
+    {
+        internal const string ApplicationName = "PK Tools Editor";
+        internal const string MustRunFromClientDirectory = "This program must be run from the client folder.";
+        internal const string WaitForAutoloader = "The Autoloader is updating the client folder. Please wait until it has finished.";
+        internal const string RunningTerminalServicesStartupProcessing = "Preparing your profile";
+        internal const string TerminalServicesStartupFailureMessage = "The terminal services start-up failed.";
+        internal const string MissingAutoloader = "The Autoloader could not be found in the client folder.";
+        internal const string ScreenNotAvailable = "The screen \"{0}\" is not available.";
+        internal const string ToolNotFound = "{0} was not found in the client folder.";
+        internal const string ConfirmDeleteWindowSet = "Delete the window set \"{0}\"?";
+    }
+}

@@ -1,0 +1,126 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Windows.Forms;
+using Xunit;
+using WeltaRia;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.User;
+
+namespace WeltaRiaEditor.Program.Tests
+{
+    /// <summary>
+    /// The PK Tools Editor as its program joins it: 239's ZalnoTixMain.Main in this test's folder
+    /// (a client folder once it holds a local Braberen database; its secure service a local
+    /// stand-in of the SOAP service), and FormMain's menus. No SQL Server is here: the editor's app
+    /// object and every screen built over the catalog stop at its connection.
+    /// </summary>
+    public class FormMainTests : IDisposable
+    {
+        private const string NoCatalog = "The ConnectionString property has not been initialized.";
+        private readonly string m_sApp = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar);
+        private readonly List<string> m_lRequests = new List<string>();
+        private HttpListener m_oService;
+
+        public void Dispose()
+        {
+            File.Delete(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName));
+            File.Delete(Path.Combine(m_sApp, "Braberen.sdf"));
+            m_oService?.Stop();
+        }
+
+        /// <summary>FormMain over the editor's configuration and a signed-in user, shown; what its load said comes back.</summary>
+        private FormMain Open(out List<string> said)
+        {
+            PKToolsConfig config = new PKToolsConfig(PKToolsConfig.PKTools.PKToolsEditor);
+            config.LoadConfiguration();
+            clsApplicationObject appObject = new clsApplicationObject { AppPath = m_sApp, AppConfig = new clsApplicationConfiguration(m_sApp), User = new clsUser { UserID = Guid.NewGuid(), UserName = "demo" } };
+            FormMain form = null;
+            said = MessageBoxCloser.Answer(() => { form = new FormMain(config, appObject); form.Show(); }, f => DialogResult.OK);
+            return form;
+        }
+
+        /// <summary>Clicks the menu item of that name (Mono's Find does not search the drop-downs) and returns what it said.</summary>
+        private static List<string> Click(FormMain form, string item)
+        {
+            return MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f => DialogResult.OK);
+        }
+
+        private static IEnumerable<ToolStripMenuItem> Items(ToolStripItemCollection items)
+        {
+            return items.OfType<ToolStripMenuItem>().SelectMany(i => new[] { i }.Concat(Items(i.DropDownItems)));
+        }
+
+        [Fact]
+        public void MainOutsideAClientFolderOnlySaysSo()
+        {
+            Assert.Equal("This program must be run from the client folder.", MessageBoxCloser.Run(() => ZalnoTixMain.Main(new[] { "demo", "secret" })));
+        }
+
+        [Fact]
+        public void MainInAClientFolderSignsInAndOpensFormMainWithItsMenus()
+        {
+            int port = SoapService.Start(m_lRequests, "<AuthenticateUserSimpleResponse xmlns=\"http://tempuri.org/\"><AuthenticateUserSimpleResult>true"
+                + "</AuthenticateUserSimpleResult><userID>" + Guid.NewGuid() + "</userID><sessionID>s1</sessionID></AuthenticateUserSimpleResponse>", out m_oService);
+            File.WriteAllText(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName),
+                "<Configuration RemoteServer1=\"http://127.0.0.1:" + port + "\" SecureService=\"/SecureServices.asmx\" />");
+            File.WriteAllText(Path.Combine(m_sApp, "Braberen.sdf"), string.Empty);
+            List<string> menus = null;
+            using (Timer closer = new Timer { Interval = 50 })
+            {
+                closer.Tick += (s, e) =>
+                {
+                    FormMain main = Application.OpenForms.OfType<FormMain>().FirstOrDefault(f => f.Visible);
+                    if (main != null && !Application.OpenForms.Cast<Form>().Any(f => f.Modal))
+                    {
+                        closer.Stop();
+                        menus = main.MainMenuStrip.Items.Cast<ToolStripItem>().Select(i => i.Text).ToList();
+                        main.Close();
+                    }
+                };
+                closer.Start();
+                List<string> said = MessageBoxCloser.Answer(() => ZalnoTixMain.Main(new[] { "demo", "secret" }), f => DialogResult.OK);
+                // The load makes the editor's app object, which opens the catalog database.
+                Assert.Equal(new[] { NoCatalog }, said);
+            }
+            Assert.Contains("<password>secret</password>", m_lRequests[0]);
+            Assert.Equal(new[] { "File", "Settings", "Tools", "External Tools", "Templates", "Help" }, menus);
+        }
+
+        [Fact]
+        public void AScreenOverTheEditorsAppObjectReportsTheCatalogAndTheWindowStays()
+        {
+            FormMain form = Open(out _);
+            Assert.Equal(new[] { NoCatalog }, Click(form, "mnuCommon"));
+            Assert.False(form.IsDisposed);
+            form.Close();
+        }
+
+        [Fact]
+        public void AMenuItemWhoseScreenNoPartHoldsSaysSoOnce()
+        {
+            FormMain form = Open(out _);
+            Assert.Equal(new[] { "The screen \"Preferences\" is not available." }, Click(form, "mnuPreferences"));
+            form.Close();
+        }
+
+        [Fact]
+        public void AnExternalToolMissingFromTheClientFolderIsNamed()
+        {
+            FormMain form = Open(out _);
+            Assert.Equal(new[] { "PKTestHarness.exe was not found in the client folder." }, Click(form, "miRunTestHarness"));
+            form.Close();
+        }
+
+        [Fact]
+        public void DoneClosesTheEditor()
+        {
+            FormMain form = Open(out _);
+            ((Button)form.Controls.Find("butDone", true)[0]).PerformClick();
+            Assert.True(form.IsDisposed);
+        }
+    }
+}
