@@ -13,5 +13,8 @@ namespace TormeVex
         }
 
         public int BrandID { get; set; }
+
+        /// <summary>The products the grid offers, in the order they were added.</summary>
+        public System.Collections.Generic.List<WeltaRia.Data.AssessmentTQProduct> Products { get; } = new System.Collections.Generic.List<WeltaRia.Data.AssessmentTQProduct>();
     }
 }

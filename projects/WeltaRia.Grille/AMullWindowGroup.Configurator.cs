@@ -45,5 +45,11 @@ namespace WeltaRia
         public virtual void GenerateBOM()
         {
         }
+
+        /// <summary>The mulled group's drawing for a drawing section: its drawing for any section, as the window group's.</summary>
+        public ArrayList GetPrimeContainers(object drawingSection)
+        {
+            return GetPrimeContainers();
+        }
     }
 }

@@ -73,11 +73,11 @@ namespace WeltaRia
         public string SolarHeatGain2 { get; set; }
 
         /// <summary>The colors (0xAARRGGBB text) the line item is drawn in.</summary>
-        public List<string> LineColors { get; set; } = new List<string>();
+        public System.Collections.ArrayList LineColors { get; set; } = new System.Collections.ArrayList();
 
-        /// <summary>The discounts the user may apply, and those applied.</summary>
+        /// <summary>The discounts the user may apply, and those applied (clsNameValueVisible, as the configurator reads them).</summary>
         public TormeVex.NameValue.clsNamefValueList AvailableDiscounts { get; set; } = new TormeVex.NameValue.clsNamefValueList();
-        public TormeVex.NameValue.clsNamefValueList Discounts { get; set; } = new TormeVex.NameValue.clsNamefValueList();
+        public System.Collections.ArrayList Discounts { get; set; } = new System.Collections.ArrayList();
 
         /// <summary>The price modifiers of the line item (clsNameValueVisible), as the configurator reads them.</summary>
         public System.Collections.ArrayList PricingModifiers { get; set; } = new System.Collections.ArrayList();
@@ -86,8 +86,10 @@ namespace WeltaRia
         public void AddDiscount(string Name, float Value, bool Replace)
         {
             if (Replace)
-                Discounts.RemoveAll(d => d.Name == Name);
-            Discounts.Add(new TormeVex.NameValue.clsNamefValue(Name, Value, Guid.NewGuid()));
+                for (int i = Discounts.Count - 1; i >= 0; i--)
+                    if (((TormeVex.NameValue.clsNameValueVisible)Discounts[i]).Name == Name)
+                        Discounts.RemoveAt(i);
+            Discounts.Add(new TormeVex.NameValue.clsNameValueVisible(Name, Value.ToString(), true));
         }
 
         /// <summary>What the line item draws.</summary>

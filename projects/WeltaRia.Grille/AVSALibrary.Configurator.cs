@@ -60,6 +60,29 @@ namespace WeltaRia
         {
         }
 
+        /// <summary>May map each window set to another brand's, or veto the transformation (DoTransformation false); the generic library leaves the mapping as it is handed.</summary>
+        public virtual void CalculateTransformationMapping(CalculateTransformationMappingArguments arguments)
+        {
+        }
+
+        /// <summary>Runs the library's public function of that name with the parameters, and gives its result.</summary>
+        public virtual object RunCustomPKFunction(RunCustomPKFunctionParams parameters)
+        {
+            System.Reflection.MethodInfo function = GetType().GetMethod(parameters.FunctionName);
+            if (function == null)
+            {
+                throw new System.MissingMethodException(GetType().FullName, parameters.FunctionName);
+            }
+
+            return function.Invoke(function.IsStatic ? null : this, parameters.Parameters);
+        }
+
+        /// <summary>The unit types a stained glass unit of the group may take; the generic library offers none.</summary>
+        public virtual List<SGUnitTypeOption> GetStainedGlassUnitTypes(AWindowGroup windowGroup)
+        {
+            return new List<SGUnitTypeOption>();
+        }
+
         /// <summary>The brands the configurator offers, as the library may change them.</summary>
         public virtual BrandList ModifyBrandList(BrandList brands)
         {

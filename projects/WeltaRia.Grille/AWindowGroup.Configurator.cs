@@ -159,5 +159,14 @@ namespace WeltaRia
             mulls.Clear();
             WindowSets.Clear();
         }
+
+        /// <summary>
+        /// The group's drawing for a drawing section (172 passes a DrawingSection, which stands in projects/WeltaRia,
+        /// or its number): nothing in the model draws one section apart, so it is the group's drawing for any section.
+        /// </summary>
+        public System.Collections.ArrayList GetPrimeContainers(object drawingSection)
+        {
+            return GetPrimeContainers();
+        }
     }
 }

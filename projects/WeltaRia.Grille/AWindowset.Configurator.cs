@@ -109,6 +109,11 @@ namespace WeltaRia
             }
         }
 
+        /// <summary>The dimensions a PK's window set picks for a unit test; the generic window set keeps its own.</summary>
+        public virtual void SelectUnitTestDimensions(SelectUnitTestDimensionsParameters parameters)
+        {
+        }
+
         /// <summary>The test data a PK's window set sets for a unit test; the generic window set has none.</summary>
         public virtual void SetTestData()
         {

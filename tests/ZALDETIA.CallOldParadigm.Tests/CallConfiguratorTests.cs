@@ -3,6 +3,7 @@ using System.Data.Common;
 using System.IO;
 using TormeVex;
 using TormeVex.Brands;
+using WeltaRia;
 using Xunit;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.LocalDataAccess;
@@ -12,7 +13,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
     public class CallConfiguratorTests
     {
         [Fact]
-        public void ConfiguratorWhoseAssemblyIsNotInstalledFailsWithTheLoadMessage()
+        public void ConfiguratorOfTheNewestVersionStartsAndRefusesAVersionWithoutBrandVersions()
         {
             string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(folder);
@@ -26,16 +27,21 @@ namespace ZALDETIA.CallOldParadigm.Tests
                     command.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
                         "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
                         "INSERT INTO Configurators VALUES ('" + configuratorID + "', 1, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
-                        "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 100, 2, 'PK100'), ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 2, 'PK101');";
+                        "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 100, 2, 'PK100'), ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 2, 'PK101');" +
+                        "CREATE TABLE BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT);" +
+                        "CREATE TABLE TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased TEXT);" +
+                        "CREATE TABLE UsersToBrands (UserID TEXT, BrandID INT);";
                     command.ExecuteNonQuery();
                 }
                 ConfiguratorStruct newest = localData.GetNewestVersion(configuratorID);
                 Assert.Equal(101, newest.PKVersion);
 
                 CallConfigurator callConfigurator = new CallConfigurator(newest, null, localData, null, Guid.Empty, null, null);
-                ApplicationException error = Assert.Throws<ApplicationException>(() => callConfigurator.CreateCustomUseConfiguratorNoDomain(Guid.Empty, 5, null, null));
-                Assert.Contains("WeltaRia.Client", error.Message);
-                Assert.Contains("WeltaRia.WindowAndDoorConfigurator", error.Message);
+                // The bridge loads 172's configurator from its assembly and starts it; with no brand versions for the
+                // PK version the configurator's own start refuses.
+                MissingPKException error = Assert.Throws<MissingPKException>(() => callConfigurator.CreateCustomUseConfiguratorNoDomain(Guid.Empty, 5, null, null));
+                Assert.Equal("There are no PK versions.", error.Message);
+                Assert.Equal(typeof(WindowAndDoorConfigurator), error.TargetSite.DeclaringType);
             }
             finally
             {

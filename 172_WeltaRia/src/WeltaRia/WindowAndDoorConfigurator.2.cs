@@ -852,9 +852,8 @@ namespace WeltaRia
 			string sAppPath = string.Empty;
 			sAppPath = System.Reflection.Assembly.GetExecutingAssembly().Location;
 			// Cuts the file name, then removes the configurator subfolder so the path points at
-			// the application root. This assumes a Windows path separator is present, since
-			// LastIndexOf returns -1 without one and Substring would then throw.
-			sAppPath = sAppPath.Substring(0, sAppPath.LastIndexOf(@"\"));
+			// the application root.
+			sAppPath = sAppPath.Substring(0, sAppPath.LastIndexOf(System.IO.Path.DirectorySeparatorChar));
 			sAppPath = sAppPath.Replace(@"Configurators\PP\PP1", string.Empty);
 			return sAppPath;
 		}

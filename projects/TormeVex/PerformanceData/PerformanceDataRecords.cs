@@ -20,6 +20,7 @@ namespace TormeVex.PerformanceData
         TotalConfigurationTime,
         ConvertLIMToWG,
         DEC,
+        AssessmentConfigurator,
     }
 
     /// <summary>The operations whose totals are counted.</summary>

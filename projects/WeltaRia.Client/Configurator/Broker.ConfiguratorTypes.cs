@@ -93,6 +93,23 @@ namespace ApplicationQuery.Broker
     }
 }
 
+namespace ApplicationQuery.Broker
+{
+    /// <summary>A query asked of any broker: a broker of this assembly answers it; another (016's) has no answer.</summary>
+    public static class QueryBrokerRequests
+    {
+        public static QueryFieldValue RequestData(this IQueryBroker broker, SingleValueQuery request, ContextQueryResultTree contextTree)
+        {
+            return broker is AQueryBroker queryBroker ? queryBroker.RequestData(request, contextTree) : QueryFieldValue.NoResult;
+        }
+
+        public static ContextQueryResultTree RequestData(this IQueryBroker broker, ContextQuery request, ContextQueryResultTree contextTree)
+        {
+            return broker is AQueryBroker queryBroker ? queryBroker.RequestData(request, contextTree) : contextTree;
+        }
+    }
+}
+
 namespace ApplicationQuery.Broker.IPC
 {
     /// <summary>The client of the broker served under an ID (QueryBrokerServer): it asks that broker, while it is served.</summary>
@@ -132,5 +149,17 @@ namespace TormeVex.ABTesting
         public ABTestCodeCollection EvaluatedCodes { get; }
         public ABTestDefinitionCollection TestDefinitions { get; }
         public AQueryBroker Broker { get; }
+
+        /// <summary>A test code is active when the evaluated codes hold it and a test defines it (any, with no definitions given).</summary>
+        public bool IsTestCodeActive(string testCode)
+        {
+            return EvaluatedCodes != null && EvaluatedCodes.HasTestCode(testCode) && (TestDefinitions == null || TestDefinitions.ContainsKey(testCode));
+        }
+
+        /// <summary>An action code is active when one of the active test codes carries it.</summary>
+        public bool IsActionCodeActive(string actionCode)
+        {
+            return EvaluatedCodes != null && EvaluatedCodes.Exists(code => code.ActionCode == actionCode && IsTestCodeActive(code.Code));
+        }
     }
 }

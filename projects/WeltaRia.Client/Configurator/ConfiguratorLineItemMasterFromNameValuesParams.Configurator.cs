@@ -9,6 +9,8 @@ namespace WeltaRia
         public clsLineItemMaster LineItemMaster { get; set; }
         public LineItemMasterList LineItemMasterList { get; set; }
         public bool ShowConfiguratorUI { get; set; }
+        /// <summary>The units' name/value pairs to make the line from, and the import's log messages.</summary>
+        public FENMEROLineData LineData { get; set; }
         public bool ConfiguratorCalledFromPurchaseView { get; set; }
         /// <summary>Whether the user's preferences changed in the configurator, and the brands' preferences then.</summary>
         public bool UpdatePreferences { get; set; }

@@ -4,11 +4,6 @@ using System.Collections.Generic;
 
 namespace WeltaRia
 {
-    /// <summary>A unit's name/value pairs imported from the unit configuration data (CreateWindowGroupFromImportData).</summary>
-    public class FENMEROImport
-    {
-    }
-
     /// <summary>The log an import of units writes to.</summary>
     public partial class FENMEROUnitImportLog
     {
@@ -23,11 +18,6 @@ namespace WeltaRia
     public partial class SeriesList : List<Series>
     {
     }
-
-    /// <summary>The unit type a stained glass unit takes when it chooses a new shape (OnChooseNewShapeForSG).</summary>
-    public enum SGUnitTypeOption
-    {
-    }
 }
 
 namespace WeltaRia.CommonPLLogic
@@ -38,23 +28,6 @@ namespace WeltaRia.CommonPLLogic
     }
 }
 
-namespace WeltaRia.BusinessLogic
-{
-    /// <summary>The questions of a product list across brands (LoadAndFilterProductList).</summary>
-    public class MultiBrandProductListQuestionList
-    {
-    }
-
-    /// <summary>A tile of a product list across brands.</summary>
-    public class MultiBrandProductListTile
-    {
-    }
-
-    /// <summary>An answer chosen on a product list.</summary>
-    public class ProductListSelectedAnswer
-    {
-    }
-}
 
 namespace TormeVex
 {

@@ -95,6 +95,45 @@ namespace WeltaRia.BusinessLogic
             return null;
         }
 
+        /// <summary>
+        /// A found product checked against the nomenclature group: its window set, loaded on its brand's (cloned) data
+        /// access, must offer, on each layout question of the name of an answered one of the group, the answer of that
+        /// name; the matched pairs are its attributes. Null when the brand no longer holds the set or an answer is not
+        /// offered. The state argument, null at its call, is not read; no rules or dimensions are checked.
+        /// </summary>
+        public static AWindowset ValidateNomenclatureSearchResult(NomenclatureSearchResult result, AWindowGroup nomenclatureWindowGroup, IAppDataAccess dataAccess,
+            ConfiguratorAppObject configAppObject, System.ComponentModel.BackgroundWorker worker, object state, GetNomenclatureSearchSettingsParams searchSettings,
+            out QAPairList attributes, out DimensionList dimensions, out LimitationList rulePassed, out bool foundDimensions, out UnitQAPairList questionsOnDifferentAssemblies)
+        {
+            attributes = new QAPairList();
+            dimensions = null;
+            rulePassed = new LimitationList();
+            foundDimensions = false;
+            questionsOnDifferentAssemblies = new UnitQAPairList();
+            var windowset = dataAccess?.GetWindowSet(result.WindowSetID, false) as AWindowset;
+            if (windowset == null)
+            {
+                return null;
+            }
+            foreach (Question answered in AnsweredQuestions(nomenclatureWindowGroup))
+            {
+                Question question = windowset.LayoutQuestions.FirstOrDefault(q => q.BackendName == answered.BackendName);
+                if (question == null)
+                {
+                    continue;
+                }
+                Answer answer = question.Answers.Cast<Answer>().FirstOrDefault(a => a.BackendName == answered.CurrentAnswer.BackendName);
+                if (answer == null)
+                {
+                    return null;
+                }
+                attributes.Add(new QAPair(question.QuestionID, answer.ID));
+            }
+            dimensions = windowset.Dimensions;
+            foundDimensions = dimensions != null && dimensions.Count > 0;
+            return windowset;
+        }
+
         private static IEnumerable<Question> AnsweredQuestions(AWindowGroup windowGroup)
         {
             foreach (AWindowset windowset in windowGroup.WindowSets)

@@ -5,5 +5,17 @@ namespace WeltaRia.BusinessLogic
     {
         public int BrandID { get; set; }
         public int ID { get; set; }
+        /// <summary>What the node held: a unit (its window set) or a room (172's configurator reads it back).</summary>
+        public TreeNodeDataTypes TreeNodeDataType { get; set; }
+    }
+}
+
+namespace WeltaRia
+{
+    /// <summary>What the node last chosen in the configurator's product tree held.</summary>
+    public enum TreeNodeDataTypes
+    {
+        Unit,
+        Room
     }
 }
