@@ -17,7 +17,7 @@ Partial Public Class SharedLibrary
         '    based on the OSRadius.
         ' IMPORTANT: Ok, the logic in this routine is difficult to follow. The best way to follow what's going on is to read the logic below and also follow along
         '    with a shop drawing open and with the pub includes open.
-        Shared Function CalcCompLengths(ByVal oCompSegs() As CompSegment, ByVal CS As CompSettings) As CompSegment()
+        Shared Function CalcCompLengths(ByVal oCompSegs() As CompSegment, Optional ByVal CS As CompSettings = Nothing) As CompSegment()
             Dim i As Integer
             Dim L2Segment As LineSegment
             Dim R2Segment As RadiusSegment

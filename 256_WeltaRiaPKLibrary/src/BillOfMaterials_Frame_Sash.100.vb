@@ -6,6 +6,7 @@ Imports WeltaRia.ParadigmPlusConstants
 Imports WeltaRia.WindowClassLibrary
 Imports WeltaRia.ClassLibrary
 Imports WeltaRia.PKLibrary.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary.CalcComLengthHelpers
 
 Partial Public Class BillOfMaterials_Frame_Sash
     Inherits VSAPKLibrary

@@ -209,7 +209,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             ' becomes the single hung meeting rail. This is an If/ElseIf, so a
                             ' unit flagged single hung never gets the slider meeting stiles
                             ' below.
-                            Dim aSubs() As CompSegment = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FrameMeetingRail"))
+                            aSubs = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FrameMeetingRail"))
 
                             For Each csCompSegment As CompSegment In RotateCompSegments(aSubs)
 
@@ -239,7 +239,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                             ' ADD FRAME_MEETINGSTILE FOR SINGLE SLIDER
 
-                            Dim aSubs() As CompSegment = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FrameMeetingStile"))
+                            aSubs = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FrameMeetingStile"))
 
                             ' A single slider gets a LeftSide stile only. A picture slider
                             ' gets both LeftSide and RightSide, with Left and Right in the
@@ -302,7 +302,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             ' Any other segment gets a frame adapter only on a sliding door
                             ' transom. A Latitude double hung that is not a transom therefore
                             ' gets just the head piece.
-                            Dim aSubs() As CompSegment = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FrameAdapter"))
+                            aSubs = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FrameAdapter"))
 
                             For Each csCompSegment As CompSegment In RotateCompSegments(aSubs)
 
@@ -370,7 +370,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                         If sWindowSeries = "Windquest Series" And (bSingleSlider Or bSingleHung) Then
 
-                            Dim aSubs() As CompSegment = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FrameSillAdapter"))
+                            aSubs = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FrameSillAdapter"))
 
                             For Each csCompSegment As CompSegment In RotateCompSegments(aSubs)
                                 ' Sill always gets a part. LeftSide gets one only when the
@@ -482,7 +482,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                         If sWindowSeries = "Windquest Series" And bDoublehung Then
 
-                            Dim aSubs() As CompSegment = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FrameSillSlope"))
+                            aSubs = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FrameSillSlope"))
 
                             For Each csCompSegment As CompSegment In RotateCompSegments(aSubs)
                                 If csCompSegment.Orientation.ToString = "Sill" Then
@@ -507,7 +507,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             ' Latitude sliders get an interior sill track on the Sill segment.
                             ' A double slider also gets an exterior track built from that same
                             ' segment, so both tracks carry the same lengths.
-                            Dim aSubs() As CompSegment = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FrameSillTrack"))
+                            aSubs = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FrameSillTrack"))
 
                             For Each csCompSegment As CompSegment In RotateCompSegments(aSubs)
                                 If csCompSegment.Orientation.ToString = "Sill" Then
@@ -717,7 +717,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                             ' Adds one pocket filler, and below one sash retainer, for each
                             ' segment the settings return. No orientation filter applies.
-                            Dim aSubs() As CompSegment = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FramePocketFiller"))
+                            aSubs = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FramePocketFiller"))
 
                             ' ADD FramePocketFiller - Both Sides
 
@@ -764,7 +764,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                                 ' Standard, non-FF double and quad doors get a sill track, the
                                 ' laminate pocket fillers and a sill screen track.
-                                Dim aSubs() As CompSegment = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FrameSillTrack"))
+                                aSubs = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FrameSillTrack"))
 
                                 ' ADD FRAME_SILLTRACK FOR SLIDING DOOR ALL SIZES AND LATITUDE
                                 ' 64563 is weps unit track. SITL64563FD00
@@ -877,7 +877,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                                 ' ADD FRAME_FIXEDPANELFRAMEADAPTER - INTERIOR
 
-                                Dim aSubs() As CompSegment = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FixedPanelFrameAdapter"))
+                                aSubs = SharedLibrary.CalcComLengthHelpers.CalcCompLengths(aConfigurations, VinylGetCompSettings_Frame(oWindow, oMb.Name, "FixedPanelFrameAdapter"))
 
                                 Dim oFixedPanelFrameAdapterPart As MultilevelBomPart = Nothing
 

@@ -588,7 +588,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         If oPart.Description.Contains("Glazing Bead") Then
             'get the cut length value of this part
             dCutLength = GetInstructionValues_Numeric(oPart.Instructions("Cut Length"))
-            dCutLength = Round(dCutLength, 0.0625, RoundDirection.High)
+            dCutLength = Round(dCutLength, 0.0625, GeneralMath.RoundDirection.Up)
 
             'add a Rounded value in to the part
             AddNewPartInstruction(oPart, "Cut Length (Rounded)", _

@@ -1,3 +1,4 @@
+Imports WeltaRia.PKLibrary.CommonConstants
 Imports System.Drawing.Printing
 Imports TormeVex
 Imports System.Data

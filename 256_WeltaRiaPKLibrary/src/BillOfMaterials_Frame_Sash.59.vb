@@ -302,7 +302,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
             oInstructions.Add(New MultilevelBomInstruction("Purchased Leadtime", 15))
             oInstructions.Add(New MultilevelBomInstruction("Cut Length", dCutLength))
 
-            CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Head Assembly", 1, Description:="Head Assembly", Summary:=sProductSequenceCode, Instructions:=oInstructions)
+            CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Head Assembly", 1, strPartType:="Head Assembly", strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
 
             sCutDescription = ""
             ' Clearing here means the sill assembly starts from an empty instruction list.
@@ -433,7 +433,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 oInstructions.Add(New MultilevelBomInstruction("Purchased Leadtime", 15))
                 oInstructions.Add(New MultilevelBomInstruction("Cut Length", dSillNosingLength))
 
-                CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Exterior Sill Nosing", 1, Summary:=sProductSequenceCode, Instructions:=oInstructions)
+                CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Exterior Sill Nosing", 1, strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
             End If
         End If
 
@@ -448,7 +448,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         oInstructions.Add(New MultilevelBomInstruction("Purchased Leadtime", 15))
         oInstructions.Add(New MultilevelBomInstruction("Cut Length", dCutLength))
 
-        CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Sill Assembly", 1, Description:="Sill Assembly", Summary:=sProductSequenceCode, Instructions:=oInstructions)
+        CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Sill Assembly", 1, strPartType:="Sill Assembly", strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
 
         sCutDescription = ""
         ' Clearing here means the left side assembly starts from an empty instruction list.
@@ -563,7 +563,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         oInstructions.Add(New MultilevelBomInstruction("Purchased Leadtime", 15))
         oInstructions.Add(New MultilevelBomInstruction("Cut Length", dCutLength))
 
-        CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Left Side Assembly", 1, Description:="Side Assembly", Summary:=sProductSequenceCode, Instructions:=oInstructions)
+        CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Left Side Assembly", 1, strPartType:="Side Assembly", strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
 
 
         ' A corner section has no right side track. That end belongs to the corner profile.
@@ -664,7 +664,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
             oInstructions.Add(New MultilevelBomInstruction("Purchased Leadtime", 15))
             oInstructions.Add(New MultilevelBomInstruction("Cut Length", dCutLength))
 
-            CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Right Side Assembly", 1, Description:="Side Assembly", Summary:=sProductSequenceCode, Instructions:=oInstructions)
+            CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Right Side Assembly", 1, strPartType:="Side Assembly", strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
         End If
 
         If sPocketConfig = "Pocket on Both Sides" Or sPocketConfig = "Pocket on Left - OSV" Then
@@ -685,7 +685,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
             oInstructions.Add(New MultilevelBomInstruction("Purchased Leadtime", 15))
             oInstructions.Add(New MultilevelBomInstruction("Cut Length", dCutLength))
 
-            CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Left Side Follower/Interlock Assembly", 1, Description:="Follower/Interlock Assembly", Summary:=sProductSequenceCode, Instructions:=oInstructions)
+            CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Left Side Follower/Interlock Assembly", 1, strPartType:="Follower/Interlock Assembly", strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
 
             dCutLength = oPartList.Item(0).Height - 0.875
 
@@ -716,7 +716,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
             oInstructions.Add(New MultilevelBomInstruction("Cut Length", dCutLength))
             oInstructions.Add(New MultilevelBomInstruction("Part Orientation", "Vertical"))
 
-            CreatePartByLookup(oAssembly, "Weatherstrip", "B5204", "5154120", "Panel Follower Weatherstrip", 1, Summary:=sProductSequenceCode, Instructions:=oInstructions)
+            CreatePartByLookup(oAssembly, "Weatherstrip", "B5204", "5154120", "Panel Follower Weatherstrip", 1, strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
 
         End If
 
@@ -738,7 +738,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
             oInstructions.Add(New MultilevelBomInstruction("Purchased Leadtime", 15))
             oInstructions.Add(New MultilevelBomInstruction("Cut Length", dCutLength))
 
-            CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Right Side Follower/Interlock Assembly", 1, Description:="Follower/Interlock Assembly", Summary:=sProductSequenceCode, Instructions:=oInstructions)
+            CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Right Side Follower/Interlock Assembly", 1, strPartType:="Follower/Interlock Assembly", strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
 
 
             'Panel Follower Trim
@@ -768,7 +768,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
             oInstructions.Add(New MultilevelBomInstruction("Cut Length", dCutLength))
             oInstructions.Add(New MultilevelBomInstruction("Part Orientation", "Vertical"))
 
-            CreatePartByLookup(oAssembly, "Weatherstrip", "B5204", "5154120", "Panel Follower Weatherstrip", 1, Summary:=sProductSequenceCode, Instructions:=oInstructions)
+            CreatePartByLookup(oAssembly, "Weatherstrip", "B5204", "5154120", "Panel Follower Weatherstrip", 1, strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
 
         End If
 
@@ -807,7 +807,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 oInstructions.Add(New MultilevelBomInstruction("Purchased Leadtime", 15))
                 oInstructions.Add(New MultilevelBomInstruction("Cut Length", dCutLength))
 
-                CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Head Nail Fin", 1, Description:="Nail Fin", Summary:=sProductSequenceCode, Instructions:=oInstructions)
+                CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Head Nail Fin", 1, strPartType:="Nail Fin", strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
             End If
         End If
 
@@ -868,7 +868,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         oInstructions.Add(New MultilevelBomInstruction("Cut Length", dCutLength))
 
         sCutDescription = sCutDescription & ", (Reference " & sCutDescriptionFrameSize & ", " & sCutDescriptionHinging & ")"
-        CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Left Side Nail Fin", 1, Description:="Nail Fin", Summary:=sProductSequenceCode, Instructions:=oInstructions)
+        CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Left Side Nail Fin", 1, strPartType:="Nail Fin", strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
 
         If Not bIsCornerSection Then
             ' Setup a profile group
@@ -912,7 +912,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
             oInstructions.Add(New MultilevelBomInstruction("Cut Length", dCutLength))
 
             sCutDescription = sCutDescription & ", (Reference " & sCutDescriptionFrameSize & ", " & sCutDescriptionHinging & ")"
-            CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Right Side Nail Fin", 1, Description:="Nail Fin", Summary:=sProductSequenceCode, Instructions:=oInstructions)
+            CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Right Side Nail Fin", 1, strPartType:="Nail Fin", strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
         End If
 
         'Interior Sill Nosing
@@ -1255,7 +1255,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         dQuantity = iTDC * 4
 
         oInstructions.Add(New MultilevelBomInstruction("Cut Length", dCutLength))
-        CreatePartByLookup(oAssembly, "Weatherstrip", "B5210", "5153510", "Sill Weatherstrip", dQuantity, Summary:=sProductSequenceCode, Instructions:=oInstructions)
+        CreatePartByLookup(oAssembly, "Weatherstrip", "B5210", "5153510", "Sill Weatherstrip", dQuantity, strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
 
         If sPocketConfig = "Pocket on Both Sides" Or sPocketConfig = "Pocket on Left - OSV" Then
             dCutLength = oWindow.Height + 0.015625 - 2.75
@@ -1266,8 +1266,8 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
             ' The quantity is the total length in inches converted to feet and then divided by
             ' 1000. Example: 96" high gives 93.265625" / 12 / 1000 ≈ 0.00777.
-            CreatePartByLookup(oAssembly, "Weatherstrip", "B5212", "5154340", "Left Side Post Interlock Weatherstrip", (dCutLength * dQuantity) / 12 / 1000, Summary:=sProductSequenceCode, Instructions:=oInstructions)
-            CreatePartByLookup(oAssembly, "Weatherstrip", "B5209", "5153670", "Left Side Post Interlock Pad", 1, "Black", Summary:=sProductSequenceCode, Instructions:=oInstructions)
+            CreatePartByLookup(oAssembly, "Weatherstrip", "B5212", "5154340", "Left Side Post Interlock Weatherstrip", (dCutLength * dQuantity) / 12 / 1000, strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
+            CreatePartByLookup(oAssembly, "Weatherstrip", "B5209", "5153670", "Left Side Post Interlock Pad", 1, "Black", strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
         End If
 
         If sPocketConfig = "Pocket on Both Sides" Or sPocketConfig = "Pocket on Right - OSV" Then
@@ -1277,8 +1277,8 @@ Partial Public Class BillOfMaterials_Frame_Sash
             oInstructions.Add(New MultilevelBomInstruction("Cut Length", dCutLength))
             oInstructions.Add(New MultilevelBomInstruction("Quantity", dQuantity))
 
-            CreatePartByLookup(oAssembly, "Weatherstrip", "B5212", "5154340", "Right Side Post Interlock Weatherstrip", (dCutLength * dQuantity) / 12 / 1000, Summary:=sProductSequenceCode, Instructions:=oInstructions)
-            CreatePartByLookup(oAssembly, "Weatherstrip", "B5209", "5153670", "Right Side Post Interlock Pad", 1, "Black", Summary:=sProductSequenceCode, Instructions:=oInstructions)
+            CreatePartByLookup(oAssembly, "Weatherstrip", "B5212", "5154340", "Right Side Post Interlock Weatherstrip", (dCutLength * dQuantity) / 12 / 1000, strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
+            CreatePartByLookup(oAssembly, "Weatherstrip", "B5209", "5153670", "Right Side Post Interlock Pad", 1, "Black", strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
 
         End If
 
@@ -1302,7 +1302,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
             oInstructions.Add(New MultilevelBomInstruction("Purchased Leadtime", 15))
 
-            CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Crate", 1, Description:="Crate", Summary:=sProductSequenceCode, Instructions:=oInstructions)
+            CreatePartByLookup(oAssembly, "DoorComponent", "BHDMS", "DoorComponent-SlideWorks", "Multi Slide Crate", 1, strPartType:="Crate", strProductSequence:=sProductSequenceCode, oInstructionList:=oInstructions)
         End If
 
 

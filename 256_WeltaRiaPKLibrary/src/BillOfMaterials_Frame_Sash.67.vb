@@ -63,7 +63,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         ' frame as laminated.
         Dim bTE As Boolean = False
         Dim sGType As String
-        For Each oSubWindow As AWindow In FindSubUnits(oWindow, "Glass")
+        For Each oSubWindow As AWindow In CommonConstants.FindSubUnits(oWindow, "Glass")
             sGType = CSSharedFunctions.GetQuestionCurrentBackEndValue(oSubWindow, "Glass", "Glass Type")
             Select Case sGType
                 Case "Lami43", _
@@ -551,7 +551,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 ' Connection barbs are counted only from operator sill lengths. iPt119 stays 0
                 ' on units without an operator, and no B5211 part is then added.
                 dLength = oSeg.CompLength
-                iPt119 += GetVistaLuxeConnectionBarbQuantity(dLength)
+                iPt119 += BillOfMaterials_Wrapping.GetVistaLuxeConnectionBarbQuantity(dLength)
 
             Else
                 sBOMPart = "Interior Stop"

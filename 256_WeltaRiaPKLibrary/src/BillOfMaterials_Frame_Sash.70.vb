@@ -134,7 +134,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
             Dim oSMG As MullHelpers.SubMullGroup = MullHelpers.GetSMGFromWindow(oWindow)
             ' Starts empty so ContainsKey works when the unit has no sub-mull group; every casing
             ' test below then fails.
-            Dim dictInteriorMullCasing As New Dictionary(Of Mull, MilenixInteriorMullCasingInfo)
+            Dim dictInteriorMullCasing As New Dictionary(Of Mull, CommonConstants.MilenixInteriorMullCasingInfo)
             If oSMG IsNot Nothing Then
                 dictInteriorMullCasing = GetInteriorMullCasingInfo(oSMG)
             End If

@@ -304,7 +304,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
       instructionList.Add(New MultilevelBomInstruction("Color", "Mill"))
       instructionList.Add(New MultilevelBomInstruction("Finish Type", "Mill"))
       CSSharedFunctions.CreatePartGeoBOM_GetCompSettings(1.21875F, , , , , -0.6875F, , -0.6875F, , , , , , , , , , , "SL", , , , seg_CompSetting)
-      CSSharedFunctions.CreatePartGeoBOM_CreatePart(seg_Desc, seg_PartNo, "Aluminum Extrusion", seg_Choice, , seg_CompSetting, oWindow, oAssembly, oSegs, oSeg, instructionList)
+      CSSharedFunctions.CreatePartGeoBOM_CreatePart(seg_Desc, seg_PartNo, "Aluminum Extrusion", seg_Choice, 0, seg_CompSetting, oWindow, oAssembly, oSegs, oSeg, instructionList)
 
       ' A trough filler is needed only where panels outnumber sill panels. French hinged doors
       ' take a single piece.
@@ -1219,7 +1219,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
       instructionList.Add(New MultilevelBomInstruction("Color", cpq_DoorSillColor))
       instructionList.Add(New MultilevelBomInstruction("Finish Type", DoorSillColor_FinishType))
       CSSharedFunctions.CreatePartGeoBOM_GetCompSettings(1.0F, , , , , -0.75F, , -0.75F, , , , , , , , , , , "SL", , , , seg_CompSetting)
-      CSSharedFunctions.CreatePartGeoBOM_CreatePart(seg_Desc, seg_PartNo, "Aluminum Extrusion", seg_Choice, , seg_CompSetting, oWindow, oAssembly, oSegs, oSeg, instructionList)
+      CSSharedFunctions.CreatePartGeoBOM_CreatePart(seg_Desc, seg_PartNo, "Aluminum Extrusion", seg_Choice, 0, seg_CompSetting, oWindow, oAssembly, oSegs, oSeg, instructionList)
 
       ' Only a sliding screen adds the post on the adjustable sill.
       If cpq_Screen.Contains("Sliding Screen") Then
@@ -1230,7 +1230,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         instructionList.Add(New MultilevelBomInstruction("Color", cpq_DoorSillColor))
         instructionList.Add(New MultilevelBomInstruction("Finish Type", DoorSillColor_FinishType))
         CSSharedFunctions.CreatePartGeoBOM_GetCompSettings(0.283F, , , , , -1.875F, , -1.875F, , , , , , , , , , , "SL", , , , seg_CompSetting)
-        CSSharedFunctions.CreatePartGeoBOM_CreatePart(seg_Desc, seg_PartNo, "Aluminum Extrusion", seg_Choice, , seg_CompSetting, oWindow, oAssembly, oSegs, oSeg, instructionList)
+        CSSharedFunctions.CreatePartGeoBOM_CreatePart(seg_Desc, seg_PartNo, "Aluminum Extrusion", seg_Choice, 0, seg_CompSetting, oWindow, oAssembly, oSegs, oSeg, instructionList)
       End If
       Dim bAddSill As Boolean = True
       If oWindow.LeftMulls.Count > 0 Then
@@ -1311,7 +1311,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
       instructionList.Add(New MultilevelBomInstruction("Frame Species", cpq_FrameSpecies))
       instructionList.Add(New MultilevelBomInstruction("Species", "Pine"))
       CSSharedFunctions.CreatePartGeoBOM_GetCompSettings(0.96875F, , , , , , , , , , , , , , , , , , "SL", , , , seg_CompSetting)
-      CSSharedFunctions.CreatePartGeoBOM_CreatePart(seg_Desc, seg_PartNo, "Wood Part", seg_Choice, , seg_CompSetting, oWindow, oAssembly, oSegs, oSeg, instructionList)
+      CSSharedFunctions.CreatePartGeoBOM_CreatePart(seg_Desc, seg_PartNo, "Wood Part", seg_Choice, 0, seg_CompSetting, oWindow, oAssembly, oSegs, oSeg, instructionList)
 
       If cpq_FrameThickness = "2 1/4""" Then
         '***Sill Filler Extension***
@@ -1322,7 +1322,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         instructionList.Add(New MultilevelBomInstruction("Frame Species", cpq_FrameSpecies))
         instructionList.Add(New MultilevelBomInstruction("Species", "Pine"))
         CSSharedFunctions.CreatePartGeoBOM_GetCompSettings(0.96875F, , , , , , , , , , , , , , , , , , "SL", , , , seg_CompSetting)
-        CSSharedFunctions.CreatePartGeoBOM_CreatePart(seg_Desc, seg_PartNo, "Wood Part", seg_Choice, , seg_CompSetting, oWindow, oAssembly, oSegs, oSeg, instructionList)
+        CSSharedFunctions.CreatePartGeoBOM_CreatePart(seg_Desc, seg_PartNo, "Wood Part", seg_Choice, 0, seg_CompSetting, oWindow, oAssembly, oSegs, oSeg, instructionList)
       End If
 
       '***Bumper Sill***
@@ -1336,7 +1336,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
       instructionList.Add(New MultilevelBomInstruction("Color", DoorSillColor_Color))
       instructionList.Add(New MultilevelBomInstruction("Finish Type", DoorSillColor_FinishType))
       CSSharedFunctions.CreatePartGeoBOM_GetCompSettings(1.143F, , , , , , , , , , , , , , , , , , "SL", , , , seg_CompSetting)
-      CSSharedFunctions.CreatePartGeoBOM_CreatePart(seg_Desc, seg_PartNo, "Aluminum Extrusion", seg_Choice, , seg_CompSetting, oWindow, oAssembly, oSegs, oSeg, instructionList)
+      CSSharedFunctions.CreatePartGeoBOM_CreatePart(seg_Desc, seg_PartNo, "Aluminum Extrusion", seg_Choice, 0, seg_CompSetting, oWindow, oAssembly, oSegs, oSeg, instructionList)
 
       Dim bAddSill As Boolean = True
       If oWindow.LeftMulls.Count > 0 Then

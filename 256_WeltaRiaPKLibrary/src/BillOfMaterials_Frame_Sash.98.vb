@@ -167,7 +167,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
          ' The string tests below depend on the Orientations enum names rendering exactly as
          ' "Head", "Sill", "LeftSide" and "RightSide". Any other value gets only the profile part
          ' and leaves sSpecialOrientation empty.
-         sPartOrientation = CType(oSeg.Orientation, ParadigmPlus.Orientations).ToString
+         sPartOrientation = CType(oSeg.Orientation, WeltaRia.PKLibrary.Orientation).ToString
 
          ' Neighbours wrap around: the first segment's previous is the last, and the last
          ' segment's next is the first. With a single segment, both are the segment itself. An
@@ -175,12 +175,12 @@ Partial Public Class BillOfMaterials_Frame_Sash
          iSeg_Prev = iSeg - 1
          If iSeg_Prev < 0 Then iSeg_Prev = oSegs.Length - 1
          oSeg_Prev = oSegs(iSeg_Prev)
-         sPartOrientation_Prev = CType(oSeg_Prev.Orientation, ParadigmPlus.Orientations).ToString
+         sPartOrientation_Prev = CType(oSeg_Prev.Orientation, WeltaRia.PKLibrary.Orientation).ToString
 
          iSeg_Next = iSeg + 1
          If iSeg_Next > oSegs.Length - 1 Then iSeg_Next = 0
          oSeg_Next = oSegs(iSeg_Next)
-         sPartOrientation_Next = CType(oSeg_Next.Orientation, ParadigmPlus.Orientations).ToString
+         sPartOrientation_Next = CType(oSeg_Next.Orientation, WeltaRia.PKLibrary.Orientation).ToString
 
          dTrimOverlapWidth = 0
          dTrimOverlapHeight = 0

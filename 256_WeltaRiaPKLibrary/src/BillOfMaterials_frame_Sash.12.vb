@@ -41,7 +41,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
             sMullOrientationIndicator = Trim(Split(oMull.VisualIndicator, ":")(0))
             oMullPart = New TormeVex.MultilevelBom("Mull Post  " & sMullOrientationIndicator, 1)
 
-            MyBase.AddNewAssembyInstruction(oMullPart, "Mull Orientation Indicator", sMullOrientationIndicator)
+            Me.AddNewAssembyInstruction(oMullPart, "Mull Orientation Indicator", sMullOrientationIndicator)
 
             sMullType = oMull.MullType.ToString
             sMullSize = ""
@@ -60,7 +60,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
             'Instructions
             If oMullPart.Instructions.Item("Mull Type") Is Nothing Then
-                MyBase.AddNewAssembyInstruction(oMullPart, "Mull Type", oMull.MullType.ToString)
+                Me.AddNewAssembyInstruction(oMullPart, "Mull Type", oMull.MullType.ToString)
             Else
                 ' Contains is a substring test, so a type already appearing inside the stored
                 ' value is not appended again. Otherwise values are joined with a slash, e.g. "A"
@@ -71,7 +71,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
             End If
 
             If oMullPart.Instructions.Item("Mull Connection Type") Is Nothing Then
-                MyBase.AddNewAssembyInstruction(oMullPart, "Mull Connection Type", sMullOption)
+                Me.AddNewAssembyInstruction(oMullPart, "Mull Connection Type", sMullOption)
             Else
                 If Not oMullPart.Instructions.Item("Mull Connection Type").Value.Contains(sMullOption) Then
                     oMullPart.Instructions.Item("Mull Connection Type").Value += "/" & sMullOption

@@ -537,6 +537,7 @@ namespace WeltaRia
         WoodSingleHungBay,
         ufNone,
         Complementary,
-        PlantOn
+        PlantOn,
+        HingedPatioDoor
     }
 }

@@ -1,0 +1,70 @@
+' Members of 256's BillOfMaterials_Frame_Sash that its pieces call and no part holds, or call in a form no piece holds,
+' written from their callers. Where no part gives a rule, the body is the plainest one (the README names each).
+
+Partial Public Class BillOfMaterials_Frame_Sash
+
+    ''' <summary>The door slab's sub-unit and product constants that the panel instructions compare with.</summary>
+    Private Class VSAConstants
+        Public Class SubUnitConstants
+            Public Const Stile As SubUnitTypes = SubUnitTypes.Stile
+            Public Const Rail As SubUnitTypes = SubUnitTypes.Rail
+            Public Const IntermediateRail As SubUnitTypes = SubUnitTypes.IntermediateRail
+            Public Const IntermediateStile As SubUnitTypes = SubUnitTypes.IntermediateStile
+            Public Const RecPanel As SubUnitTypes = SubUnitTypes.WoodPanel
+        End Class
+        Public Class ProductTypeConstants
+            Public Const MANU_HingedPatioDoor As ProductTypes = ProductTypes.HingedPatioDoor
+        End Class
+    End Class
+
+    ''' <summary>The frame's mass centre; the vinyl frame declares one and sets nothing on it.</summary>
+    Private Class FrameMassCenterInfo
+    End Class
+
+    ''' <summary>Whether a single dependent unit keeps its loose accessory groove fillers; nothing sets it.</summary>
+    Private bIsDependent_Single As Boolean
+
+    ''' <summary>The mull pieces' form of AddNewAssembyInstruction: an instruction added to a list that a part takes later.</summary>
+    Private Sub AddNewAssembyInstruction(ByVal oInstructions As MultilevelBomInstructionList, ByVal strInstructionName As String, ByVal strValue As String)
+        oInstructions.Add(New MultilevelBomInstruction(strInstructionName, strValue))
+    End Sub
+
+    ''' <summary>The integral mull parts of a vinyl frame; no part gives the rule, so it allocates none.</summary>
+    Private Function VinylAllocateMullParts(ByVal oWindow As AWindow, ByVal oFrameAssembly As MultilevelBom, ByVal oMullList As MullList) As MultilevelBomPartList
+        Return New MultilevelBomPartList
+    End Function
+
+    ''' <summary>The direct set picture frame's parts; no part gives the rule, so it adds none.</summary>
+    Private Sub CreateBOMParts_TransomsStudioPicture_Frame_NEW(ByVal oWindow As AWindow, ByVal oAssembly As MultilevelBom, ByVal oSegs() As CompSegment, ByVal sWindowProductName As String)
+    End Sub
+
+    ''' <summary>The hung window's frame parts; no part gives the rule, so it adds none.</summary>
+    Private Sub CreateBOMParts_DoubleHung_Frame(ByVal oWindow As AWindow, ByVal oAssembly As MultilevelBom, ByVal oSegs() As CompSegment)
+    End Sub
+
+    ''' <summary>The super saw's frame length added to a VistaLuxe frame segment; no part gives it, so it adds nothing.</summary>
+    Private Function GetVistaLuxeSuperSawFrameAdd(ByVal oWindow As AWindow, ByVal oSeg As CompSegment) As Single
+        Return 0
+    End Function
+
+    ''' <summary>The older VistaLuxe core's four part offsets; no part gives them, so they stay as passed.</summary>
+    Private Sub GetVistaLuxeCorePartOffsets_Old(ByVal oWindow As AWindow, ByRef sOffset1 As Single, ByRef sOffset2 As Single, ByRef sOffset3 As Single, ByRef sOffset4 As Single)
+    End Sub
+
+    ''' <summary>The connection barbs of a stop holder of the length; no part gives the rule, so it counts none.</summary>
+    Private Function GetVistaLuxeConnectionBarbQuantity_StopHolder(ByVal sLength As Single) As Integer
+        Return 0
+    End Function
+
+End Class
+
+''' <summary>The string helpers the casing pieces call.</summary>
+Public Class SharedFunctions
+
+    ''' <summary>The value as text; nothing gives an empty string.</summary>
+    Public Shared Function StringOf(ByVal Value As Object) As String
+        If Value Is Nothing Then Return ""
+        Return Value.ToString
+    End Function
+
+End Class
