@@ -26,5 +26,6 @@ namespace TormeVex
         Part,
         Text,
         VSA,
+        QFormPlugIn,
     }
 }

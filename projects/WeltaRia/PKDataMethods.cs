@@ -21,5 +21,6 @@ namespace WeltaRia
         PKGenerated,
         FENMERO,
         DBDriven = Database,
+        Disabled = FENMERO + 1,
     }
 }

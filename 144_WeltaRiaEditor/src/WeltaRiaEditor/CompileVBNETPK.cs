@@ -225,7 +225,7 @@ namespace WeltaRiaEditor
             }
             _configuratorRDA = new WeltaRia.Data.RemoteDataAccess();
             _configuratorRDA.Initialize(sqlConnectionString, null, null, null, null, null, null, null, WeltaRia.PKDataMethods.Disabled, null, pkVersion,
-                                        null, DateTime.MinValue, DateTime.MinValue, false, null, null, 0, ManufacturerMeasurementTypes.English_Inch_Pound, ManufacturerMeasurementTypes.English_Inch_Pound, string.Empty, null,
+                                        null, DateTime.MinValue, DateTime.MinValue, false, null, null, 0, ManufacturerMeasurementTypes.Imperial, ManufacturerMeasurementTypes.Imperial, string.Empty, null,
                                         null, null, null, null, null, DateTime.Today, null, new TormeVex.CentralizedProductFiltering.CentralizedProductFilterRuleSet(), default(WebConfiguratorContext));
             // Plugins are compiled against database data, not against already built plugin
             // libraries.
@@ -549,7 +549,7 @@ namespace WeltaRiaEditor
                     int? assemblyBase = null;
 
                     // Compute the new address before the compile operation.
-                    assemblyBase = VBNETCompile.GetBaseAddressForCompile(VBNETCompile.BaseAddressedFiles.PKLibrary, _useRandomBaseAddresses, _startingBaseAddress, computeNext: true, min: MIN_BASE_ADDRESS, max: MAX_BASE_ADDRESS);
+                    assemblyBase = VBNETCompile.GetBaseAddressForCompile(VBNETCompile.BaseAddressedFiles.PKLibrary, _useRandomBaseAddresses, _startingBaseAddress, FullCompile: true, PreferredBaseAddresses: null, MinBaseAddress: MIN_BASE_ADDRESS, MaxBaseAddress: MAX_BASE_ADDRESS, PKLibraryID: ssi.ID);
 
                     string assemblyFilePath = CompileAndSave(script, project, ssi, assemblyBase);
                     UpdateStartingBaseAddress(assemblyFilePath);
@@ -568,7 +568,7 @@ namespace WeltaRiaEditor
 
                 int? assemblyBase = null;
                 // Compute the new address before the compile operation.
-                assemblyBase = VBNETCompile.GetBaseAddressForCompile(VBNETCompile.BaseAddressedFiles.Library, _useRandomBaseAddresses, _startingBaseAddress, computeNext: true, min: MIN_BASE_ADDRESS, max: MAX_BASE_ADDRESS);
+                assemblyBase = VBNETCompile.GetBaseAddressForCompile(VBNETCompile.BaseAddressedFiles.Library, _useRandomBaseAddresses, _startingBaseAddress, FullCompile: true, PreferredBaseAddresses: null, MinBaseAddress: MIN_BASE_ADDRESS, MaxBaseAddress: MAX_BASE_ADDRESS, PKLibraryID: ssi.ID);
 
                 string assemblyFilePath = CompileAndSave(script, project, ssi, assemblyBase);
                 UpdateStartingBaseAddress(assemblyFilePath);
@@ -617,7 +617,7 @@ namespace WeltaRiaEditor
                 int? assemblyBase = null;
 
                 // Compute the new address before the compile operation.
-                assemblyBase = VBNETCompile.GetBaseAddressForCompile(VBNETCompile.BaseAddressedFiles.Common, _useRandomBaseAddresses, _startingBaseAddress, computeNext: true, min: MIN_BASE_ADDRESS, max: MAX_BASE_ADDRESS);
+                assemblyBase = VBNETCompile.GetBaseAddressForCompile(VBNETCompile.BaseAddressedFiles.Common, _useRandomBaseAddresses, _startingBaseAddress, FullCompile: true, PreferredBaseAddresses: null, MinBaseAddress: MIN_BASE_ADDRESS, MaxBaseAddress: MAX_BASE_ADDRESS, PKLibraryID: ssi.ID);
 
                 string assemblyFilePath = CompileAndSave(script, project, ssi, assemblyBase);
                 UpdateStartingBaseAddress(assemblyFilePath);
