@@ -315,6 +315,16 @@ namespace WeltaRiaEditor
             }
         }
 
+        /// <summary>Shows a screen over the window set selected in the list; without one, says so.</summary>
+        private void ShowWindowSetScreen(Func<int, Form> create)
+        {
+            WindowSet windowSet = lstWindowSets.SelectedItem as WindowSet;
+            if (windowSet == null)
+                MessageBox.Show(this, Strings.SelectWindowSet, Strings.ApplicationName);
+            else
+                ShowScreen(() => create(windowSet.WindowSetID));
+        }
+
         /// <summary>The one message of a menu item whose screen no part holds.</summary>
         private void ScreenNotAvailable(object sender)
         {
@@ -444,7 +454,7 @@ namespace WeltaRiaEditor
         private void mnuSettingsAlternateDescriptions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuSettingsManufacturerBrands_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuSettingsNomenclature_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuSettingsRoom_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuSettingsRoom_Click(object sender, EventArgs e) { ShowScreen(() => new FormRoomEditor(AppObject)); }
         private void mnuSizeRecommendationAwardsSetup_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuStackingProcess_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTempaltesLimitations_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
@@ -460,10 +470,10 @@ namespace WeltaRiaEditor
         private void MnuTemplatesExtensibleMullQuestions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTemplatesGrilles_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTemplatesLookupTemplate_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuTemplatesMullAssignment_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void MnuTemplatesMullOptions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesMullAssignment_Click(object sender, EventArgs e) { ShowScreen(() => new frmMullGeneral(AppObject)); }
+        private void MnuTemplatesMullOptions_Click(object sender, EventArgs e) { ShowWindowSetScreen(id => new frmWindowSetMulls(id, AppObject)); }
         private void MnuTemplatesMullQuestions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void MnuTemplatesMullValues_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void MnuTemplatesMullValues_Click(object sender, EventArgs e) { ShowWindowSetScreen(id => new frmMullList(id, AppObject)); }
         private void mnuTemplatesPricing_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTemplatesQuestions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuToolsGenerateDiscountCodesForPriceMods_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }

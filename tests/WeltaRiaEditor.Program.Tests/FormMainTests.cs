@@ -6,6 +6,7 @@ using System.Net;
 using System.Windows.Forms;
 using Xunit;
 using WeltaRia;
+using WeltaRiaEditor.Tests;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.User;
@@ -112,6 +113,27 @@ namespace WeltaRiaEditor.Program.Tests
         {
             FormMain form = Open(out _);
             Assert.Equal(new[] { "PKTestHarness.exe was not found in the client folder." }, Click(form, "miRunTestHarness"));
+            form.Close();
+        }
+
+        [Fact]
+        public void HandlersOfFiveMenusOpenTheirScreensOverTheEditorsAppObject()
+        {
+            // FormMain's editor app object is the one over a data access in memory; its load still
+            // reads the brands from the catalog, which is not here. One window set is selected.
+            PKToolsConfig config = new PKToolsConfig(PKToolsConfig.PKTools.PKToolsEditor);
+            clsApplicationObject appObject = new clsApplicationObject { AppPath = m_sApp, AppConfig = new clsApplicationConfiguration(m_sApp), User = new clsUser { UserID = Guid.NewGuid(), UserName = "demo" } };
+            FormMain form = new FormMain(config, appObject);
+            System.Reflection.FieldInfo field = typeof(FormMain).GetField("m_oEditorAppObject", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+            field.SetValue(form, EditorMemory.Editor());
+            MessageBoxCloser.Answer(() => form.Show(), f => DialogResult.OK);
+            ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
+            var opened = new List<string>();
+            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues" })
+                MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f => { opened.Add(f.GetType().Name); return DialogResult.Cancel; });
+            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList" }, opened);
+            // The in-memory app object has no preferences to save when FormMain closes.
+            field.SetValue(form, null);
             form.Close();
         }
 

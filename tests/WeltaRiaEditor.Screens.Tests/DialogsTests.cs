@@ -4,6 +4,7 @@ using System.Linq;
 using System.Windows.Forms;
 using WeltaRia;
 using Xunit;
+using WeltaRiaEditor.Tests;
 
 namespace WeltaRiaEditor.Screens.Tests
 {
@@ -29,7 +30,7 @@ namespace WeltaRiaEditor.Screens.Tests
         [Fact]
         public void MullListAddsAMullValueThroughTheDataAccess()
         {
-            var dataAccess = new ScreensOpenTests.MemoryDataAccess();
+            var dataAccess = new EditorMemory.MemoryDataAccess();
             var timer = WhenOpen<frmMullValues>(dialog =>
             {
                 FieldOf(dialog, "txtDisplayName").Text = "Narrow";
@@ -38,7 +39,7 @@ namespace WeltaRiaEditor.Screens.Tests
                 ((ComboBox)FieldOf(dialog, "cboOrientation")).SelectedItem = MullOrientations.Horizontal;
                 ((Button)FieldOf(dialog, "butSave")).PerformClick();
             });
-            using (var list = new frmMullList(7, ScreensOpenTests.Editor(dataAccess)))
+            using (var list = new frmMullList(7, EditorMemory.Editor(dataAccess)))
             {
                 list.Show();
                 ((Button)list.Controls.Find("butAddMull", true)[0]).PerformClick();
@@ -52,7 +53,7 @@ namespace WeltaRiaEditor.Screens.Tests
         public void MullValueRefusesANonNumericValueAndSavesAnEditedOneUnderItsID()
         {
             var id = Guid.NewGuid();
-            var dataAccess = new ScreensOpenTests.MemoryDataAccess();
+            var dataAccess = new EditorMemory.MemoryDataAccess();
             dataAccess.Answers["GetMullValues"] = new List<MullValues> { new MullValues { ID = id, DisplayName = "Wide", BackendName = "W", MullValue = 3, MullOrder = 1, MullType = MullTypes.FieldMull, HelpImageLocation = "", HelpImageDescription = "" } };
             var refused = new List<string>();
             var boxes = WhenOpen<Form>(box =>
@@ -61,7 +62,7 @@ namespace WeltaRiaEditor.Screens.Tests
                 refused.Add(box.Text);
                 box.Close();
             });
-            using (var dialog = new frmMullValues(7, ScreensOpenTests.Editor(dataAccess), id))
+            using (var dialog = new frmMullValues(7, EditorMemory.Editor(dataAccess), id))
             {
                 dialog.Show();
                 Assert.Equal("3", FieldOf(dialog, "txtValue").Text);
@@ -81,7 +82,7 @@ namespace WeltaRiaEditor.Screens.Tests
         [Fact]
         public void WindowSetMullsAddsAMullOptionThroughTheDataAccess()
         {
-            var dataAccess = new ScreensOpenTests.MemoryDataAccess();
+            var dataAccess = new EditorMemory.MemoryDataAccess();
             dataAccess.Answers["AddEditMullOption"] = 12;
             ExtensibleMull added = null;
             var timer = WhenOpen<frmMulls>(dialog =>
@@ -91,7 +92,7 @@ namespace WeltaRiaEditor.Screens.Tests
                 ((ComboBox)FieldOf(dialog, "cboOrientation")).SelectedItem = MullOrientations.Vertical;
                 ((Button)FieldOf(dialog, "butSave")).PerformClick();
             });
-            using (var mulls = new frmWindowSetMulls(7, ScreensOpenTests.Editor(dataAccess)))
+            using (var mulls = new frmWindowSetMulls(7, EditorMemory.Editor(dataAccess)))
             {
                 mulls.Show();
                 ((Button)mulls.Controls.Find("butAddMull", true)[0]).PerformClick();
