@@ -76,8 +76,8 @@ namespace ZALDETIA.BOMGenerator.GUI
             this.m_oPartNumbers = m_AO.DataAccess.GetPartNumbers();
 
             LoadLookUpData(this.m_nBOMLookupTableID);
-            LookupTableUiHelper.LoadAttributeInputTree(this.tvFields, RuleLookupUseTypes.BOMLookup,
-                new InputFieldCache(), this.m_AO.DataAccess);
+            LookupTableUiHelper.LoadAttributeInputTree(this.tvFields, RuleLookupUseTypes.BOMLookups,
+                new InputFieldCache(), this.m_AO.DataAccess, 0);
             // Edit mode is entered only if the list actually selected the requested ID. An ID that
             // is not in the list just leaves the form in browse mode.
             if (this.m_nBOMLookupTableID != -1)
@@ -151,7 +151,7 @@ namespace ZALDETIA.BOMGenerator.GUI
             // explicitly, afterwards, so details load exactly once for the final selection.
             m_IsLoadingLookupsList = true;
             LookupTableUiHelper.LoadLookupTablesIntoGrid(this.m_AO.DataAccess.GetRuleLookupTableNames(
-                RuleLookupUseTypes.BOMLookup, RuleLookupTypes.NonDimensional, 0),
+                RuleLookupUseTypes.BOMLookups, RuleLookupTypes.NonDimensional, 0),
                 this.dgLookUps, true, tableIdToSelect);
             m_IsLoadingLookupsList = false;
             DisableEditing();
@@ -168,7 +168,7 @@ namespace ZALDETIA.BOMGenerator.GUI
             _lastLoadedLookup = null;
             // A new table starts with no notes and no loaded record to compare against.
             _notesForNewTable = null;
-            btnTableNotes.Image = Resources.XPNoNotes;
+            btnTableNotes.Image = WeltaRiaEditor.Properties.Resources.XPNoNotes;
             this.txtName.Text = "";
             this.txtID.Text = "";
             this.dgLookUp.Columns.Clear();
@@ -176,7 +176,7 @@ namespace ZALDETIA.BOMGenerator.GUI
             this.chbxValidateFullPartNumbers.Checked = false;
 
             var valueCol = LookupTableUiHelper.CreateBuiltInValueColumn(
-                RuleLookupUseTypes.BOMLookup, this.m_oPartNumbers);
+                RuleLookupUseTypes.BOMLookups, this.m_oPartNumbers);
             this.dgLookUp.Columns.Add(valueCol);
 
             this.EnableDisableAttributeGridActions();
@@ -202,7 +202,7 @@ namespace ZALDETIA.BOMGenerator.GUI
             var nameID = LookupTableUiHelper.GetCurrentTable(dgLookUps);
             if (nameID != null)
             {
-                rlarl = this.m_AO.DataAccess.GetRuleLookupAttributeRecordList(nameID.ID, RuleLookupUseTypes.BOMLookup);
+                rlarl = this.m_AO.DataAccess.GetRuleLookupAttributeRecordList(nameID.ID, RuleLookupUseTypes.BOMLookups);
             }
             return rlarl;
         }
@@ -228,7 +228,7 @@ namespace ZALDETIA.BOMGenerator.GUI
                 var rlarl = this.GetCurrentAttributeRecordList();
                 if (!string.IsNullOrWhiteSpace(rlarl.ParentLookup.TableNotes))
                 {
-                    btnTableNotes.Image = Resources.XPNotes;
+                    btnTableNotes.Image = WeltaRiaEditor.Properties.Resources.XPNotes;
                 }
                 this.txtName.Text = rlarl.ParentLookup.Name;
                 this.txtID.Text = rlarl.ParentLookup.ID.ToString();
@@ -334,11 +334,11 @@ namespace ZALDETIA.BOMGenerator.GUI
                     lookupID = Convert.ToInt32(this.txtID.Text);
                 }
 
-                var ret = LookupTableHelper.ValidateLookupTableName(m_AO.DataAccess, lookupName, lookupID, RuleLookupUseTypes.BOMLookup);
+                var ret = LookupTableHelper.ValidateLookupTableName(m_AO.DataAccess, lookupName, lookupID, RuleLookupUseTypes.BOMLookups);
                 if (string.IsNullOrEmpty(ret))
                 {
                     // Only a positive ID is treated as an existing table.
-                    ret = LookupTableUiHelper.ValidateNonDimLookupGrid(this.dgLookUp, RuleLookupUseTypes.BOMLookup, lookupID > 0, out rlarl);
+                    ret = LookupTableUiHelper.ValidateNonDimLookupGrid(this.dgLookUp, RuleLookupUseTypes.BOMLookups, lookupID > 0, out rlarl);
                 }
 
                 if (!string.IsNullOrEmpty(ret))
@@ -368,7 +368,7 @@ namespace ZALDETIA.BOMGenerator.GUI
                     saveSuccess = true;
                     if (updatedExisting)
                     {
-                        MessageBox.Show(this, Strings.MessageUpdateScriptAfterLookupEdit, this.Text, MessageBoxButtons.OK);
+                        MessageBox.Show(this, WeltaRiaEditor.TemplatesLogicCore.Strings.MessageUpdateScriptAfterLookupEdit, this.Text, MessageBoxButtons.OK);
                     }
                 }
                 catch (Exception ex)
@@ -402,7 +402,7 @@ namespace ZALDETIA.BOMGenerator.GUI
             if (nameId != null && MessageBox.Show(string.Format("Are you sure you want to remove the {0} lookup table?", nameId.Name), "Add/Edit Lookups",
                 MessageBoxButtons.YesNo) == DialogResult.Yes)
             {
-                LookupTableHelper.DeleteLookup(m_AO.DataAccess, m_AO.ChangeControl, nameId.ID, RuleLookupUseTypes.BOMLookup);
+                LookupTableHelper.DeleteLookup(m_AO.DataAccess, m_AO.ChangeControl, nameId.ID, RuleLookupUseTypes.BOMLookups);
                 this.LoadLookUpData(null);
             }
         }
@@ -791,7 +791,7 @@ namespace ZALDETIA.BOMGenerator.GUI
             if (DataGridViewHelper.CheckGridEditState(this.dgLookUp, false))
             {
                 this.DoPaste(new GridCopyPasteEventArgs(this.dgLookUp, GridControlTypes.RuleLookupsGrid,
-                    GridCopyPasteFunctionTypes.Insert));
+                    GridCopyPasteFunctionTypes.InsertCopiedRows));
             }
         }
 
@@ -836,7 +836,7 @@ namespace ZALDETIA.BOMGenerator.GUI
                     // contains the part numbers that could be not yet valid
                     copyPaste.ColumnNameWithUnlimitedDropdown = gridView.Columns[gridView.Columns.Count - 1].Name;
                 }
-                copyPaste.PasteClipboard((((DataGridView)e.GridControl)), (e.FuntionType == GridCopyPasteFunctionTypes.Insert));
+                copyPaste.PasteClipboard((((DataGridView)e.GridControl)), (e.FuntionType == GridCopyPasteFunctionTypes.InsertCopiedRows));
             }
 
             this.EnableDisableAttributeGridActions();

@@ -65,7 +65,8 @@ namespace TormeVex
     public enum GridControlTypes
     {
         DataGridView = 0,
-        iGrid = 1
+        iGrid = 1,
+        RuleLookupsGrid
     }
 
     /// <summary>

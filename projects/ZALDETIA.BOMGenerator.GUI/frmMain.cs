@@ -8,8 +8,9 @@ namespace ZALDETIA.BOMGenerator.GUI
     /// <summary>
     /// The BOM Generator's main window (015's start opens it with the editor's app object and the
     /// helper set to the chosen brand): it loads the brand's BOM tables into the helper and opens
-    /// the tool's views on them, the grid of BOM items by product (frmGridView) and the preview
-    /// of a base unit's BOM (frmPreview).
+    /// the tool's views on them, the grid of BOM items by product (frmGridView), the preview
+    /// of a base unit's BOM (frmPreview) and the search and replace over BOM rules and lookup
+    /// tables (frmSearchReplace).
     /// </summary>
     public class frmMain : Form
     {
@@ -36,6 +37,7 @@ namespace ZALDETIA.BOMGenerator.GUI
             ToolStripMenuItem mnuView = new ToolStripMenuItem("&View");
             mnuView.DropDownItems.Add("&Grid View", null, (s, e) => ShowView(new frmGridView(AHC, m_oAppObject)));
             mnuView.DropDownItems.Add("&Preview", null, (s, e) => ShowView(new frmPreview(AHC)));
+            mnuView.DropDownItems.Add("&Search and Replace", null, (s, e) => ShowView(new frmSearchReplace(m_oAppObject)));
             mnuMain.Items.Add(mnuFile);
             mnuMain.Items.Add(mnuView);
             MainMenuStrip = mnuMain;

@@ -1,0 +1,65 @@
+using System;
+using System.Linq;
+using System.Windows.Forms;
+
+namespace TormeVex
+{
+    /// <summary>
+    /// Copies a DataGridView's selected cells to the clipboard as tab-separated lines and pastes
+    /// such text back from the current cell (written from the lookup screens' and the editor's
+    /// calls; in no part).
+    /// </summary>
+    public class DataGridViewCopyPasteManager
+    {
+        /// <summary>
+        /// The drop-down column whose cells take a pasted value that is not among their items.
+        /// In the other drop-down columns such a value is not pasted.
+        /// </summary>
+        public string ColumnNameWithUnlimitedDropdown { get; set; }
+
+        public static void CopySelectedToClipboard(DataGridView grid)
+        {
+            if (grid.GetCellCount(DataGridViewElementStates.Selected) > 0)
+                Clipboard.SetDataObject(grid.GetClipboardContent());
+        }
+
+        /// <summary>
+        /// Pastes the clipboard's lines from the current cell, a line a row and a tab a column:
+        /// inserted as new rows before the current row, or over the rows from it, rows added as
+        /// needed. Read-only cells and columns past the last are skipped.
+        /// </summary>
+        public void PasteClipboard(DataGridView grid, bool insertRows)
+        {
+            string text = Clipboard.GetText();
+            if (string.IsNullOrEmpty(text) || grid.Columns.Count == 0)
+                return;
+
+            string[] lines = text.TrimEnd('\r', '\n').Split(new[] { "\r\n", "\n" }, StringSplitOptions.None);
+            DataGridViewCell start = grid.CurrentCell ?? grid[0, 0 < grid.Rows.Count ? 0 : grid.Rows.Add()];
+            int rowIndex = start.RowIndex;
+            foreach (string line in lines)
+            {
+                if (insertRows || rowIndex >= grid.Rows.Count || grid.Rows[rowIndex].IsNewRow)
+                    grid.Rows.Insert(Math.Min(rowIndex, grid.NewRowIndex < 0 ? grid.Rows.Count : grid.NewRowIndex), 1);
+
+                string[] values = line.Split('\t');
+                for (int i = 0; i < values.Length && start.ColumnIndex + i < grid.Columns.Count; i++)
+                {
+                    DataGridViewCell cell = grid[start.ColumnIndex + i, rowIndex];
+                    if (cell.ReadOnly)
+                        continue;
+
+                    var comboCell = cell as DataGridViewComboBoxCell;
+                    if (comboCell != null && !comboCell.Items.Cast<object>().Any(item => Equals(item, values[i])))
+                    {
+                        if (grid.Columns[cell.ColumnIndex].Name != this.ColumnNameWithUnlimitedDropdown)
+                            continue;
+                        comboCell.Items.Add(values[i]);
+                    }
+                    cell.Value = values[i];
+                }
+                rowIndex++;
+            }
+        }
+    }
+}
