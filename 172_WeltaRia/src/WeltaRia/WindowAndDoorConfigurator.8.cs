@@ -466,7 +466,7 @@ namespace WeltaRia
             // for example "...\PK-1".
             var pkDir = testharness
                 ? "C:\\test"
-                : spkpath + "\\PK" + (isPKVersioned ? "" : pkversionnum.ToString());
+                : Path.Combine(spkpath, "PK" + (isPKVersioned ? "" : pkversionnum.ToString()));
             var pkDirShared = pkDir;
             // On a terminal session with the shared app folder enabled, the shared PK directory
             // moves under TerminalServerDatabaseDirectory. This happens unless sharing is enabled
@@ -477,8 +477,8 @@ namespace WeltaRia
                     appConfig.TerminalServicesSharedPKDatabaseMinimumPKVersion > pkversionnum ||
                     pkversionnum <= 0) // don't use the shared database if we have a version less than specified.
                     // pkversionnum is be 0 when running against test pk for harness tests
-                    pkDirShared = appConfig.TerminalServerDatabaseDirectory + "\\" + sprivatepath + "\\PK" +
-                                  (isPKVersioned ? "" : pkversionnum.ToString());
+                    pkDirShared = Path.Combine(appConfig.TerminalServerDatabaseDirectory, sprivatepath, "PK" +
+                                  (isPKVersioned ? "" : pkversionnum.ToString()));
                 // For unversioned PK on a terminal session the local directory follows the shared
                 // one, so both point at the same files.
                 if (pkversionnum < 0 && !testharness) pkDir = pkDirShared;
@@ -486,7 +486,7 @@ namespace WeltaRia
 
             var imagesPathLocal = testharness
                 ? "C:\\test\\Images"
-                : spkpath.Substring(0, spkpath.LastIndexOf("\\")) + "\\Images";
+                : Path.Combine(Path.GetDirectoryName(spkpath), "Images");
             var imagesPathNetwork = pkPath + "\\Images";
             if (debug != 0)
                 imagesPathNetwork = CommonLibrary.Constants.GeneralConstants.DEBUGProjectsDirectory + "Zaldetia\\Braberen\\Images\\";
@@ -537,10 +537,10 @@ namespace WeltaRia
                     case LocalDataAccessTypes.OLEDB:
                         // A .sdf Braberen file is preferred when both exist; otherwise the .mdb
                         // path is used even if that file is absent.
-                        if (File.Exists(dbSharedDir + "\\braberen.sdf"))
-                            rdbcCPP = dbSharedDir + "\\braberen.sdf";
+                        if (File.Exists(Path.Combine(dbSharedDir, "braberen.sdf")))
+                            rdbcCPP = Path.Combine(dbSharedDir, "braberen.sdf");
                         else
-                            rdbcCPP = dbSharedDir + "\\braberen.mdb";
+                            rdbcCPP = Path.Combine(dbSharedDir, "braberen.mdb");
                         var dir = pkDirShared;
                         // The main database folder carries the main brand's version suffix when
                         // versioned.
@@ -549,12 +549,12 @@ namespace WeltaRia
                         var dbType = CommonLibrary.Brands.BrandsHelper.Exists_PPlusDBFile(dir);
                         if (dbType == CommonLibrary.Brands.BrandDatabaseType.AccessPPlusDB)
                         {
-                            rdbcSQL = dir + "\\paradigmplus.mdb";
+                            rdbcSQL = Path.Combine(dir, "paradigmplus.mdb");
                             dataProvider = CommonLibrary.DataProviderType.Microsoft;
                         }
                         else if (dbType == CommonLibrary.Brands.BrandDatabaseType.SqliteDB)
                         {
-                            rdbcSQL = dir + "\\paradigmplus.db3";
+                            rdbcSQL = Path.Combine(dir, "paradigmplus.db3");
 
                             dataProvider = CommonLibrary.DataProviderType.Sqlite;
                         }
@@ -609,8 +609,8 @@ namespace WeltaRia
                 }
 
                 // check for pk updating --- instead of including the internal backendname we should really use the external electrical catalog name for testing if the brand exists - by the data access class.
-                if (!Directory.Exists(pkDir + (isPKVersioned ? m_brandPKversions[b.BrandID].ToString() : "") + "\\" +
-                                      b.BackendName))
+                if (!Directory.Exists(Path.Combine(pkDir + (isPKVersioned ? m_brandPKversions[b.BrandID].ToString() : ""),
+                                      b.BackendName)))
                 {
                     brands.RemoveAt(e);
                     if (pkversionnum < 0)
