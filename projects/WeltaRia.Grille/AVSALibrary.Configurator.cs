@@ -68,13 +68,7 @@ namespace WeltaRia
         /// <summary>Runs the library's public function of that name with the parameters, and gives its result.</summary>
         public virtual object RunCustomPKFunction(RunCustomPKFunctionParams parameters)
         {
-            System.Reflection.MethodInfo function = GetType().GetMethod(parameters.FunctionName);
-            if (function == null)
-            {
-                throw new System.MissingMethodException(GetType().FullName, parameters.FunctionName);
-            }
-
-            return function.Invoke(function.IsStatic ? null : this, parameters.Parameters);
+            return RunFunction(parameters.FunctionName, parameters.Parameters);
         }
 
         /// <summary>The unit types a stained glass unit of the group may take; the generic library offers none.</summary>
