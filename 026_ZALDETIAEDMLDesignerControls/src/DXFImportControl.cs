@@ -15,6 +15,7 @@ using ZALDETIA.EDMLCore.Elements.Component.TextComponent;
 using ZALDETIA.EDMLCore.Elements.Point;
 using ZALDETIA.EDMLCore.Elements.Value;
 using WeltaRia.PKLibrary;
+using ComponentTypes = WeltaRia.PKLibrary.ComponentTypes;
 
 namespace ZALDETIA.EDMLDesigner.Controls
 {

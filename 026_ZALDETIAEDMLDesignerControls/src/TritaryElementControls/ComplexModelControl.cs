@@ -6,7 +6,7 @@ using System.Text;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using WeltaRia.PKLibrary;
-using WeltaRia.PKLibrary.SharedLibrary;
+using static WeltaRia.PKLibrary.SharedLibrary;
 using ZALDETIA.EDMLCore;
 using ZALDETIA.EDMLCore.Elements.Model;
 using ZALDETIA.EDMLCore.Elements.Component;
