@@ -149,17 +149,17 @@ namespace ZALDETIA.EDMLDesigner.Controls.Forms
          {
             switch (component.Type)
             {
-               case ComponentTypes.Line:
+               case ComponentTypes.LineComponent:
                   pnlLineDetails.Visible = true;
 
                   if (((ALineComponent)component).LineComponentType == LineComponentTypes.StartPointEndPoint)
                      gbAnchorOptions.Visible = true;
 
                   break;
-               case ComponentTypes.Radius:
+               case ComponentTypes.RadiusComponent:
                   pnlRadiusDetails.Visible = true;
 
-                  if (((ARadiusComponent)component).RadiusComponentType == RadiusComponentTypes.StartPointEndPoint)
+                  if (((ARadiusComponent)component).RadiusComponentType == RadiusComponentTypes.StartPointRadiusEndPointRadiusComponent)
                      gbAnchorOptions.Visible = true;
 
                   break;
@@ -195,7 +195,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.Forms
          {
             switch (component.Type)
             {
-               case ComponentTypes.Line:
+               case ComponentTypes.LineComponent:
                   if (cbxLineLength.Text == string.Empty && cbxLineLength.SelectedItem == null)
                   {
                      // An empty length is an error only for the two length/angle types. A
@@ -214,7 +214,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.Forms
                         sbErrors.AppendLine("The entered length must be a numeric value.");
                   }
                   break;
-               case ComponentTypes.Radius:
+               case ComponentTypes.RadiusComponent:
                   if (cbxRadiusRadius.Text == string.Empty && cbxRadiusRadius.SelectedItem == null)
                   {
                      sbErrors.AppendLine("A value must be entered for the radius.");
@@ -266,7 +266,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.Forms
          {
             switch (component.Type)
             {
-               case ComponentTypes.Line:
+               case ComponentTypes.LineComponent:
                   ALineComponent lineComponent = (ALineComponent)component;
                   
                   // Only a start/end line with no length gets one computed. Saving an empty length
@@ -296,8 +296,8 @@ namespace ZALDETIA.EDMLDesigner.Controls.Forms
                         case ValueTypes.PropertyBinding:
                            // Selects the property with a matching ID. Text is then set to that ID
                            // so the box shows it even if no item matches.
-                           cbxLineLength.SelectedValue = ((PropertyBindingValue)lineComponent.Length).TargetProperty.ID;
-                           cbxLineLength.Text = ((PropertyBindingValue)lineComponent.Length).TargetProperty.ID;
+                           cbxLineLength.SelectedValue = ((PropertyBindingValue)lineComponent.Length).Property.ID;
+                           cbxLineLength.Text = ((PropertyBindingValue)lineComponent.Length).Property.ID;
                            break;
                         default:
                            MessageBox.Show(this, "The value type of the line's length is not known.  Cannot load details.", "Unknown Value Type", MessageBoxButtons.OK, MessageBoxIcon.Error);
@@ -324,7 +324,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.Forms
                   }
 
                   break;
-               case ComponentTypes.Radius:
+               case ComponentTypes.RadiusComponent:
                   ARadiusComponent radiusComponent = (ARadiusComponent)component;
 
                   if (radiusComponent.Radius != null)
@@ -336,8 +336,8 @@ namespace ZALDETIA.EDMLDesigner.Controls.Forms
                            cbxRadiusRadius.Text = ((StaticValue)radiusComponent.Radius).Value;
                            break;
                         case ValueTypes.PropertyBinding:
-                           cbxRadiusRadius.SelectedValue = ((PropertyBindingValue)radiusComponent.Radius).TargetProperty.ID;
-                           cbxRadiusRadius.Text = ((PropertyBindingValue)radiusComponent.Radius).TargetProperty.ID;
+                           cbxRadiusRadius.SelectedValue = ((PropertyBindingValue)radiusComponent.Radius).Property.ID;
+                           cbxRadiusRadius.Text = ((PropertyBindingValue)radiusComponent.Radius).Property.ID;
                            break;
                         default:
                            MessageBox.Show(this, "The value type of the radius's length is not known.  Cannot load details.", "Unknown Value Type", MessageBoxButtons.OK, MessageBoxIcon.Error);
@@ -352,16 +352,16 @@ namespace ZALDETIA.EDMLDesigner.Controls.Forms
 
                   switch (radiusComponent.RadiusComponentType)
                   {
-                     case RadiusComponentTypes.StartPointEndPoint:
+                     case RadiusComponentTypes.StartPointRadiusEndPointRadiusComponent:
                         lblComponentType.Text = "Start Point / Radius / End Point";
                         break;
-                     case RadiusComponentTypes.CenterRadiusStartEndAngle:
+                     case RadiusComponentTypes.BrabeRenRadiusStartEndRadiusComponent:
                         lblComponentType.Text = "Center Point / Radius / Start Angle / End Angle";
                         break;
-                     case RadiusComponentTypes.LastPointEndPoint:
+                     case RadiusComponentTypes.LastPointRadiusEndPointRadiusComponent:
                         lblComponentType.Text = "Last Point / Radius / End Point";
                         break;
-                     case RadiusComponentTypes.LastPointStartAngleEndAngle:
+                     case RadiusComponentTypes.LastPointRadiusStartAngleEndAngleRadiusComponent:
                         lblComponentType.Text = "Last Point / Radius / Start Angle / End Point";
                         break;
                   }
@@ -428,7 +428,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.Forms
          {
             switch (component.Type)
             {
-               case ComponentTypes.Line:
+               case ComponentTypes.LineComponent:
                   ALineComponent lineComponent = (ALineComponent)component;
                   
                   // A selected item always wins and becomes a property binding, so loading a
@@ -448,7 +448,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.Forms
                   }
 
                   break;
-               case ComponentTypes.Radius:
+               case ComponentTypes.RadiusComponent:
                   ARadiusComponent radiusComponent = (ARadiusComponent)component;
                   
                   if (cbxRadiusRadius.SelectedItem != null)
