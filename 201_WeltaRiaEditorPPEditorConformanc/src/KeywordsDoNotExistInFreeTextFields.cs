@@ -266,9 +266,9 @@ namespace WeltaRiaEditor.PPEditorConformanceRules
 
             foreach (var param in this.ConformanceRule.Parameters)
             {
-                if (param.Name.StartsWith("Keyword", StringComparison.InvariantCultureIgnoreCase) && !this.DisallowedKeywords.Contains(param.Value))
+                if (param.Name.StartsWith("Keyword", StringComparison.InvariantCultureIgnoreCase) && !this.DisallowedKeywords.Contains(param.ValueForEditing))
                 {
-                    this.DisallowedKeywords.Add(param.Value);
+                    this.DisallowedKeywords.Add(param.ValueForEditing);
                 }
             }
 

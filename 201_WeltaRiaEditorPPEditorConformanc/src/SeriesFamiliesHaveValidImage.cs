@@ -66,9 +66,8 @@ namespace WeltaRiaEditor.PPEditorConformanceRules
                     using (SqlDataReader dataReader = cmd.ExecuteReader())
                     {
                         List<string> tableNames = BuildTables();
-                        // The helper appends to sb and adds to failedRecordCount by reference, so
-                        // both start empty and at zero.
-                        ivHelper.ValidateFromDatabase(dataReader, tableNames, sb, ref failedRecordCount, true);
+                        // The helper appends to sb, which starts empty, and sets failedRecordCount.
+                        ivHelper.ValidateFromDatabase(dataReader, tableNames, sb, out failedRecordCount, true);
 
                         message = sb.ToString();
                     }
@@ -93,7 +92,7 @@ namespace WeltaRiaEditor.PPEditorConformanceRules
             if (this.ivHelper == null)
                 this.ivHelper = new ImageValidationHelper();
 
-            return this.ivHelper.ValidateInputParamters(this.ConformanceRule.Parameters, ref message);
+            return this.ivHelper.ValidateInputParamters(this.ConformanceRule.Parameters, out message);
         }
         #endregion
 

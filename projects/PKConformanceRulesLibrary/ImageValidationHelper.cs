@@ -95,6 +95,12 @@ namespace PKConformanceRulesLibrary
             return Union(selects);
         }
 
+        /// <summary>The images of the series families: the templates of type 7 (the editor's TemplateTypes.SeriesFamily).</summary>
+        public string GetSeriesFamilyImageSqlCommand()
+        {
+            return Union(new[] { Select("Series Families", "Templates", "ImageLocation", false, "Type = 7") });
+        }
+
         /// <summary>The InfoLink images of every table that has one; the table is its label without spaces.</summary>
         public string GetInfoLinksSqlCommand(bool includeEmpty)
         {
