@@ -157,6 +157,8 @@ namespace WeltaRiaEditor
         SkyWall,
         CommonFrame,
         CornerUnit,
+        // 278, 271, 239: members of another version
+        UNDEFINED = Standard,
     }
     
     public enum ProductFilterMessage {
@@ -320,6 +322,7 @@ namespace WeltaRiaEditor
         // 278, 271, 239: members of another version
         None = NotSpecified,
         Undefined = NotSpecified,
+        UNDEFINED = NotSpecified,
     }
     
     /// <summary>

@@ -471,7 +471,7 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
             oAvailableSeries.Add(new KeyValuePair<string, int>(Strings.DefaultSelectionAny, 0));
             // In these columns UNDEFINED stands for Any, as 0 does for series.
             oAvailableProductTypes.Add(new KeyValuePair<string, ProductTypes>(Strings.DefaultSelectionAny, ProductTypes.UNDEFINED));
-            oAvailableShapes.Add(new KeyValuePair<string, WindowTypes>(Strings.DefaultSelectionAny, WindowTypes.UNDEFINED));
+            oAvailableShapes.Add(new KeyValuePair<string, WindowTypes>(Strings.DefaultSelectionAny, WindowTypes.NotSet));
             oAvailableBaseProductTypes.Add(new KeyValuePair<string, ProductTypes>(Strings.DefaultSelectionAny, ProductTypes.UNDEFINED));
             // The unset product configuration is labelled Standard rather than Any.
             oAvailableProductConfigurations.Add(new KeyValuePair<string, ProductConfigurations>(Strings.DefaultSelectionStandard, ProductConfigurations.UNDEFINED));

@@ -34,7 +34,7 @@ namespace ZALDETIA.ZalnoTix.DrawingDiscovery.UI
             this.lblStatusMessage = new System.Windows.Forms.Label();
             this.panel1 = new System.Windows.Forms.Panel();
             this.btnClose = new System.Windows.Forms.Button();
-            this.ctlDrawingOffsetGroupListing = new ZALDETIA.ZalnoTix.DrawingDiscovery.UI.DrawingOffsetGroupListingControl();
+            this.ctlDrawingOffsetGroupListing = new WeltaRiaEditor.DrawingDiscovery.UI.DrawingOffsetGroupListingControl();
             this.pnlStatus.SuspendLayout();
             this.panel1.SuspendLayout();
             this.SuspendLayout();

@@ -13,9 +13,9 @@ namespace ZALDETIA.ZalnoTix.DrawingDiscovery.UI
     /// </summary>
     public partial class DrawingOffsetsForm : Form
     {
-        private ZALDETIA.ZalnoTix.TemplatesLogicCore.PKChangeControl m_oChangeControl;
+        private WeltaRiaEditor.TemplatesLogicCore.PKChangeControl m_oChangeControl;
         private Boolean m_bReadOnly;
-        ZALDETIA.ZalnoTix.Data.IEditorDataAccess _dataAccess;
+        WeltaRiaEditor.Data.IEditorDataAccess _dataAccess;
    
         /// <summary>
         /// Class constructor.
@@ -30,7 +30,7 @@ namespace ZALDETIA.ZalnoTix.DrawingDiscovery.UI
         /// <param name="appIcon">The form's icon.</param>
         /// <param name="changeControl">The application change control.</param>
         /// <param name="readOnly">Flag to indicate whether the form controls are read-only or not.</param>
-        public void Initialize(Icon appIcon, ZALDETIA.ZalnoTix.TemplatesLogicCore.PKChangeControl changeControl, Boolean readOnly, ZALDETIA.ZalnoTix.Data.IEditorDataAccess dataAccess)
+        public void Initialize(Icon appIcon, WeltaRiaEditor.TemplatesLogicCore.PKChangeControl changeControl, Boolean readOnly, WeltaRiaEditor.Data.IEditorDataAccess dataAccess)
         {
             // This must be called before the form loads: Load and the save, remove and reload
             // handlers use the data access and change control set here.

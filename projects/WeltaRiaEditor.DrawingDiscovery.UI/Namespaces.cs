@@ -1,0 +1,5 @@
+// The namespaces 024's files import and no part declares.
+namespace ZALDETIA.BusinessLogic { }
+namespace ZALDETIA.DataAccess { }
+namespace ZALDETIA.RuleBuilder { }
+namespace ZALDETIA.ZalnoTix.TemplatesLogicCore { }

@@ -1,0 +1,43 @@
+namespace WeltaRiaEditor.DrawingDiscovery.UI.Properties
+{
+    /// <summary>The images of this assembly: the drawing offset groups' new, copy, delete, save and cancel buttons (blank placeholders).</summary>
+    internal class Resources
+    {
+        private static global::System.Resources.ResourceManager resourceMan;
+
+        internal static global::System.Resources.ResourceManager ResourceManager
+        {
+            get
+            {
+                if (object.ReferenceEquals(resourceMan, null))
+                    resourceMan = new global::System.Resources.ResourceManager("WeltaRiaEditor.DrawingDiscovery.UI.Properties.Resources", typeof(Resources).Assembly);
+                return resourceMan;
+            }
+        }
+
+        internal static global::System.Drawing.Bitmap XPNew
+        {
+            get { return (global::System.Drawing.Bitmap)ResourceManager.GetObject("XPNew"); }
+        }
+
+        internal static global::System.Drawing.Bitmap XPCopy
+        {
+            get { return (global::System.Drawing.Bitmap)ResourceManager.GetObject("XPCopy"); }
+        }
+
+        internal static global::System.Drawing.Bitmap XPDelete
+        {
+            get { return (global::System.Drawing.Bitmap)ResourceManager.GetObject("XPDelete"); }
+        }
+
+        internal static global::System.Drawing.Bitmap XPSave
+        {
+            get { return (global::System.Drawing.Bitmap)ResourceManager.GetObject("XPSave"); }
+        }
+
+        internal static global::System.Drawing.Bitmap XPCancel
+        {
+            get { return (global::System.Drawing.Bitmap)ResourceManager.GetObject("XPCancel"); }
+        }
+    }
+}

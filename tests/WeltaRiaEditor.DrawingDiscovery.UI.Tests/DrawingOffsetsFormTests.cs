@@ -1,0 +1,81 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+using WeltaRiaEditor.Data;
+using WeltaRiaEditor.DrawingDiscovery.UI;
+using WeltaRiaEditor.TemplatesLogicCore;
+using WeltaRiaEditor.Tests;
+using Xunit;
+using ZALDETIA.ZalnoTix.DrawingDiscovery.UI;
+
+namespace WeltaRiaEditor.DrawingDiscovery.UI.Tests
+{
+    public class DrawingOffsetsFormTests
+    {
+        private static EditorMemory.MemoryDataAccess DataAccess(params DrawingOffsetGroup[] groups)
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetAllDrawingOffsetGroups"] = groups;
+            dataAccess.Answers["GetDrawingOffsetGroup"] = groups.FirstOrDefault();
+            dataAccess.Answers["GetAllDrawingOffsetGroupTypes"] = new[] { new DrawingOffsetGroupType { Name = "Double Hung" } };
+            dataAccess.Answers["GetSeries"] = new[] { new KeyValuePair<string, int>("Series 100", 100) };
+            dataAccess.Answers["GetProductTypes"] = new KeyValuePair<string, ProductTypes>[0];
+            dataAccess.Answers["GetShapes"] = new KeyValuePair<string, WindowTypes>[0];
+            dataAccess.Answers["GetProductConfigurations"] = new KeyValuePair<string, ProductConfigurations>[0];
+            dataAccess.Answers["GetAssignedDrawingOffsetCases"] = new DrawingOffsetCase[0];
+            dataAccess.Answers["GetOffsetGroupAvailableTemplates"] = new KeyValuePair<TemplateTypes, List<KeyValuePair<string, int>>>[0];
+            return dataAccess;
+        }
+
+        private static DrawingOffsetsForm Open(EditorMemory.MemoryDataAccess dataAccess, bool readOnly = false)
+        {
+            var editorDataAccess = (IEditorDataAccess)dataAccess.GetTransparentProxy();
+            var form = new DrawingOffsetsForm();
+            form.Initialize(null, new PKChangeControl(1, Guid.NewGuid(), "ann", editorDataAccess), readOnly, editorDataAccess);
+            form.Show();
+            Application.DoEvents();
+            return form;
+        }
+
+        private static ToolStripItem Tool(Control listing, string name)
+        {
+            return listing.Controls.Find("toolStripList", true).Concat(listing.Controls.Find("toolStripDetails", true)).Cast<ToolStrip>()
+                .SelectMany(t => t.Items.Cast<ToolStripItem>()).Single(i => i.Name == name);
+        }
+
+        [Fact]
+        public void AGroupOfTheDatabaseIsCopiedUnderANewNameAndSavedAsANewGroup()
+        {
+            var group = new DrawingOffsetGroup { Name = "Casement offsets", ID = 4, GroupType = new DrawingOffsetGroupType { Name = "Double Hung" } };
+            var dataAccess = DataAccess(group);
+            DrawingOffsetsForm form = Open(dataAccess);
+            var listing = (DrawingOffsetGroupListingControl)form.Controls.Find("ctlDrawingOffsetGroupListing", true).Single();
+            Assert.Equal(new[] { group }, listing.DataContext);
+            // Windows' grid selects its first row when it is bound and the list then takes that row's group from
+            // the database; Mono's grid selects none.
+            typeof(DrawingOffsetGroupListingControl).GetProperty("CurrentOffsetGroup").SetValue(listing, dataAccess.Answers["GetDrawingOffsetGroup"]);
+            Assert.Equal(new[] { "Any", "Series 100" }, listing.AvailableSeries.Select(s => s.Key));
+
+            Tool(listing, "tsbCopy").PerformClick();
+            Tool(listing, "tsbSave").PerformClick();
+
+            var saved = (ADrawingOffsetGroup)dataAccess.Calls.Single(c => c.MethodName == "SaveDrawingOffsetGroup").Args[0];
+            Assert.Equal("Copy of Casement offsets", saved.Name);
+            Assert.Equal(ADrawingOffsetGroup.UNSET_ID, saved.ID);
+            form.Close();
+        }
+
+        [Fact]
+        public void AReadOnlyFormHidesTheEditingToolsAndNamesTheTypesInItsOwnTexts()
+        {
+            DrawingOffsetsForm form = Open(DataAccess(), readOnly: true);
+            var listing = (DrawingOffsetGroupListingControl)form.Controls.Find("ctlDrawingOffsetGroupListing", true).Single();
+            Assert.False(listing.Controls.Find("toolStripList", true).Single().Visible);
+            Assert.False(listing.Controls.Find("toolStripDetails", true).Single().Visible);
+            Assert.Equal("Double hung", listing.AvailableDrawingOffsetGroupTypes.Single().Name);
+            Assert.Equal("Standard", listing.AvailableProductConfigurations.Single().Key);
+            form.Close();
+        }
+    }
+}
