@@ -10,6 +10,7 @@ namespace ZALDETIA.InventoryManager
         /// </summary>
         None,  //0
         Transfer,  //1
-        InternalRequisition  //2
+        InternalRequisition,  //2
+        AsRequired
     }
 }

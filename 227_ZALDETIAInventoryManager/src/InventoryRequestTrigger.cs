@@ -6,6 +6,7 @@ namespace ZALDETIA.InventoryManager
         /// Stored as a byte. None, 0, means the request was made by hand.
         /// </summary>
         None,  //0
-        AutoKanBan  //1
+        AutoKanBan,  //1
+        MinMax
     }
 }

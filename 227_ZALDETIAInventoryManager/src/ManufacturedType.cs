@@ -7,6 +7,8 @@ namespace ZALDETIA.InventoryManager
         /// </summary>
         None = -1, 
         MTS = 0, 
-        MTO = 1
+        MTO = 1,
+        Manufactured,
+        Neither
     }
 }

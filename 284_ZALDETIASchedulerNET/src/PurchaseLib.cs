@@ -10,7 +10,7 @@ namespace ZALDETIA.SchedulerNET
     /// Helpers for merging purchase order lines and working out stock quantity changes during
     /// receiving.
     /// </summary>
-    public static class PurchaseLib
+    public static partial class PurchaseLib
     {
         public static System.Collections.Generic.List<PurchasedPart> CombineIdenticalPurchasedParts(System.Collections.ArrayList alPurchasedParts)
         {

@@ -78,6 +78,10 @@ namespace ZALDETIA.SchedulerNET
             });
             AddScreen("Shipping", "Drop ETA", () => { DropETAControl control = new DropETAControl(); control.Initialize(m_oAppObject, m_oDataAccess, Icon); return control; });
             AddScreen("Reports", "Status Report", () => new FormStatusReport(m_oDataAccess, m_oAppObject.User));
+            // As the inventory manager's menu (226) shows it: only when configured and for a user with the right.
+            if (m_oConfig.TrackPointMassMaintenance && BaseDataAccess.GetUserSecurity(m_oAppObject.User, "MPTrackPointMassMaintenance"))
+                AddScreen("Inventory", "TrackPoint Mass Maintenance", () => new TrackPointMaintenance.FormMaintenanceMain(m_oConfig, Icon, m_oAppObject.User,
+                    BaseDataAccess.GetUserSecurity(m_oAppObject.User, "MPEditPartTreeInfo"), m_oAppObject.AppConfig));
         }
 
         /// <summary>The entries, as "area/screen".</summary>

@@ -5,6 +5,8 @@ namespace TormeVex
     {
         Undefined,
         PartCutUnitOfMeasure,
-        NotSpecified
+        NotSpecified,
+        ResellUnit,
+        CutLengthUnit
     }
 }

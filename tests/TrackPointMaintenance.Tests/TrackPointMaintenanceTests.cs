@@ -1,0 +1,192 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using System.Xml;
+using TormeVex.Security;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.SchedulerNET;
+using ZALDETIA.User;
+
+namespace TrackPointMaintenance.Tests
+{
+    /// <summary>TrackPoint mass maintenance, opened from the scheduler's main window, and the rules its tabs check.</summary>
+    public class TrackPointMaintenanceTests : IDisposable
+    {
+        private readonly string m_sFolder = Path.Combine(Path.GetTempPath(), "trackpoint-" + Guid.NewGuid().ToString("N"));
+
+        public TrackPointMaintenanceTests()
+        {
+            Directory.CreateDirectory(m_sFolder);
+        }
+
+        public void Dispose()
+        {
+            Directory.Delete(m_sFolder, true);
+        }
+
+        private FormScheduler Window(string Rights)
+        {
+            new Encryption().Encrypt("<scheduler><config TrackPointMassMaintenance=\"true\" /></scheduler>", Path.Combine(m_sFolder, "scheduler.config.enc"));
+            SchedulerConfiguration config = new SchedulerConfiguration(m_sFolder, "");
+            clsUser user = new clsUser { UserName = "planner", UserID = Guid.NewGuid(), SecurityXML = "<ZALDETIASecurity>" + Rights + "</ZALDETIASecurity>" };
+            BaseDataAccess data = new BaseDataAccess();
+            data.Initialize("", "", "", Guid.Empty, config, user, "");
+            return new FormScheduler(new clsApplicationObject { User = user, AppConfig = new clsApplicationConfiguration() }, data, config);
+        }
+
+        [Fact]
+        public void TheMainWindowOpensMassMaintenanceWhichReportsTheRefusedLoadOfTheTrackPointData()
+        {
+            using (FormScheduler window = Window("<MPTrackPointMassMaintenance Value=\"1\" />"))
+            {
+                window.Show();
+                Form screen = null;
+                string error = null;
+                List<string> dialogs = MessageBoxCloser.Answer(() => screen = (Form)window.OpenScreen("Inventory/TrackPoint Mass Maintenance"), dialog =>
+                {
+                    error = dialog.Controls.Find("textError", true).Single().Text;
+                    return DialogResult.OK;
+                });
+
+                Assert.IsType<FormMaintenanceMain>(screen);
+                Assert.Equal(new[] { "Error" }, dialogs);
+                Assert.Contains("ConnectionString", error);
+                screen.Dispose();
+            }
+        }
+
+        [Fact]
+        public void TheMainWindowOffersMassMaintenanceOnlyToAUserWithTheRight()
+        {
+            using (FormScheduler window = Window(""))
+            {
+                Assert.DoesNotContain("Inventory/TrackPoint Mass Maintenance", window.Screens);
+            }
+        }
+
+        /// <summary>A TrackPoint data set as the database gives it, with the columns these tests use.</summary>
+        private static DataSet TrackPointData()
+        {
+            DataSet ds = new DataSet();
+            Dictionary<string, string[]> tables = new Dictionary<string, string[]>
+            {
+                { "ParentBranches", new[] { "BranchID" } }, { "Branches", new[] { "BranchID", "ParentBranchID", "Name", "IsActive" } },
+                { "BranchSubLocations", new[] { "BranchID" } }, { "Vendors", new[] { "VendorID" } }, { "ItemGroups", new[] { "GroupID" } },
+                { "ItemTypes", new[] { "ItemTypeID" } }, { "ItemMasters", new[] { "ItemMasterID", "Code", "Description", "GroupID", "ItemTypeID" } },
+                { "ItemLocations", new[] { "ItemMasterID", "BranchID" } }, { "VendorPartLocations", new[] { "ItemMasterID", "BranchID", "VendorID" } },
+                { "UnitsOfMeasure", new[] { "ItemMasterID", "UnitName", "IsResellUoM", "IsCutLengthUoM" } },
+                { "ItemMasterStandardCosting", new[] { "ItemMasterID" } },
+                { "ParadigmPlusParts_Parts", new[] { "PartNumber", "PartDescription", "UnitOfMeasure", "CutLengthUnitOfMeasure" } },
+            };
+            foreach (KeyValuePair<string, string[]> table in tables)
+            {
+                DataTable t = ds.Tables.Add(table.Key);
+                foreach (string column in table.Value)
+                    t.Columns.Add(column, column.EndsWith("ID") ? typeof(int) : column.StartsWith("Is") ? typeof(bool) : typeof(string));
+            }
+            TrackPointMaintenanceDataAccess.AddRelations(ds);
+            ds.Tables["ItemMasters"].Rows.Add(1, "DOOR-1", "Door", 0, 0);
+            ds.Tables["ItemMasters"].Rows.Add(2, "DOOR-2", "Door", 0, 0);
+            ds.Tables["Branches"].Rows.Add(10, 0, "North", true);
+            ds.Tables["Branches"].Rows.Add(20, 0, "South", true);
+            ds.Tables["ItemLocations"].Rows.Add(1, 10);
+            ds.AcceptChanges();
+            return ds;
+        }
+
+        [Fact]
+        public void AnItemMasterNeedsACodeThatNoOtherItemMasterHasWhileUnchangedOnesAreNotChecked()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables["ItemMasters"].Rows.Add(3, "door-1", "Copy", 0, 0);
+            ds.Tables["ItemMasters"].Rows.Add(4, " ", "Blank", 0, 0);
+            using (ItemMastersControl control = new ItemMastersControl())
+            {
+                control.Initialize(ds, null, null);
+                DataTable errors;
+
+                Assert.False(control.ValidateData(out errors));
+                Assert.Equal(new[] { "<Empty>|The code is required.", "door-1|The code is used by another item master." },
+                    errors.Rows.Cast<DataRow>().Select(r => r["Identifier"] + "|" + r["ErrorMessage"]).OrderBy(s => s));
+
+                ds.Tables["ItemMasters"].Rows[2]["Code"] = "DOOR-3";
+                ds.Tables["ItemMasters"].Rows[3]["Code"] = "DOOR-4";
+                Assert.True(control.ValidateData(out errors));
+            }
+        }
+
+        [Fact]
+        public void AnActiveBranchNeedsANameButAnInactiveOneDoesNot()
+        {
+            DataSet ds = TrackPointData();
+            using (BranchesControl control = new BranchesControl())
+            {
+                control.Initialize(ds, null);
+                DataTable errors;
+                ds.Tables["Branches"].Rows.Add(30, 0, "", false);
+                Assert.True(control.AllBranchesValid(out errors));
+
+                ds.Tables["Branches"].Rows[0]["Name"] = DBNull.Value;
+                Assert.False(control.AllBranchesValid(out errors));
+                Assert.Equal("The name is required.", errors.Rows[0]["ErrorMessage"]);
+            }
+        }
+
+        [Fact]
+        public void TheBranchesTabsAddItemLocationsGivesTheSelectedItemMasterALocationOnlyWhereItHasNone()
+        {
+            DataSet ds = TrackPointData();
+            using (Form form = new Form())
+            using (ItemMastersControl items = new ItemMastersControl { Dock = DockStyle.Fill })
+            {
+                form.Controls.Add(items);
+                items.Initialize(ds, null, null);
+                form.Show();
+                DataGridView grid = items.Controls.OfType<DataGridView>().Single();
+                grid.ClearSelection();
+                grid.Rows[0].Cells[1].Selected = true;
+
+                items.AddNewItemLocationsToSelectedItemMasters(new List<int> { 10, 20 });
+
+                Assert.Equal(new[] { "1/10", "1/20" }, ds.Tables["ItemLocations"].Rows.Cast<DataRow>().Select(r => r["ItemMasterID"] + "/" + r["BranchID"]));
+                Assert.Equal(DataRowState.Added, ds.Tables["ItemLocations"].Rows[1].RowState);
+            }
+        }
+
+        [Fact]
+        public void APartTakesItsResellAndCutLengthUnitsFromItsItemMaster()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables["UnitsOfMeasure"].Rows.Add(1, "EA", true, false);
+            ds.Tables["UnitsOfMeasure"].Rows.Add(1, "FT", false, true);
+            DataRow part = ds.Tables["ParadigmPlusParts_Parts"].Rows.Add("DOOR-1", "Old", null, null);
+
+            new TrackPointMaintenanceDataAccess(null, null, true).UpdateParadigmPlusPartFromItemMaster(ref part, ds, true);
+
+            Assert.Equal(new object[] { "DOOR-1", "Door", "EA", "FT" }, part.ItemArray);
+        }
+
+        [Fact]
+        public void ASavedChangeListReadsBackWithEachItemsChanges()
+        {
+            InventoryChangeList changes = new InventoryChangeList();
+            changes.Add("1", "Code", "DOOR-1", "DOOR-9");
+            changes.Add("1", "Description", "Door", "Steel door");
+            changes.Add("2", "Code", "DOOR-2", "DOOR-8");
+            XmlDocument doc = new XmlDocument();
+            doc.LoadXml(changes.GetXml());
+
+            InventoryChangeList loaded = new InventoryChangeList();
+            loaded.LoadXml(doc);
+
+            Assert.Equal(new[] { "1", "2" }, loaded.Changes.Keys);
+            Assert.Equal(changes.Changes["1"].GetListOfChanges(), loaded.Changes["1"].GetListOfChanges());
+            Assert.Equal(2, loaded.Changes["1"].GetListOfChanges().Count);
+        }
+    }
+}
