@@ -18,7 +18,7 @@ using WeltaRia.ProgrammingPoints;
 using WeltaRia.Security.WebServices.Client;
 using WeltaRia.WebCommon;
 using ZALDETIA.QuoteManagement;
-using ParadigmPlusAppConfig = ZALDETIA.ApplicationConfiguration.ParadigmPlusAppConfig;
+using ParadigmPlusAppConfig = WeltaRia.ParadigmPlusAppConfig;
 using Strings = WeltaRia.PKTestHarness.Resources.Strings;
 using ZALDETIA.PriceBook.RemoteDataAccessSQL;
 using ZALDETIA.UnitConfigurationDataAccess;
