@@ -328,7 +328,7 @@ namespace WeltaRia.PKTestHarness
 		}
 
 		// use when editing and for update product knowledge and copy
-		private IConfigurator CreateConfigurator (ConfiguratorStructPP CS, int iBrandID, bool creatingPKCache, clsLineItemMaster lineItemMaster, bool allowChangeBrandsOnEdit)
+		private IConfigurator CreateConfigurator (ConfiguratorStructPP CS, int iBrandID, bool creatingPKCache, clsLineItemMaster lineItemMaster = null, bool allowChangeBrandsOnEdit = false)
 		{
 			
 			// With no client selected, Guid.Empty is passed as the client.

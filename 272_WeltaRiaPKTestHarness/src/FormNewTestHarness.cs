@@ -501,7 +501,7 @@ namespace WeltaRia.PKTestHarness
             };
         }
 
-        private void CreateNewLine(bool Insert, string QuickCode, bool SunRoom, TouchQuoteParameters touchQuoteParams, FormNewTestHarness.NameValueImportParams nameValueImport)
+        private void CreateNewLine(bool Insert, string QuickCode, bool SunRoom = false, TouchQuoteParameters touchQuoteParams = null, FormNewTestHarness.NameValueImportParams nameValueImport = null)
         {
             // Returns without doing anything when OnStartAction(true) refuses to start.
             if (!OnStartAction(true))
