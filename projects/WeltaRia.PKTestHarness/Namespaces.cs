@@ -50,4 +50,3 @@ namespace ZALDETIA.Reports { }
 namespace ZALDETIA.UnitConfigurationDataAccess { }
 namespace ZALDETIA.WebServicesCommon { }
 namespace ParadigmPlus.ParadigmPlusDataAccess.ProductRender { }
-namespace WeltaRia.PKTestHarness.Properties { }
