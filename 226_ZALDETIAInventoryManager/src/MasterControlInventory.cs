@@ -139,8 +139,8 @@ namespace ZALDETIA.InventoryManager
 			InitializeComponent();
 			// miInvAdjustmentQty_Click reads these Tags to choose the adjustment type. Any new
 			// adjustment menu item needs one.
-			miInvAdjustmentQtyOnHand.Tag = QuantityAdjustType.OnHand;
-			miInvAdjustmentQtyScrap.Tag = QuantityAdjustType.Scrap;
+			miInvAdjustmentQtyOnHand.Tag = QuantityAdjustType.OnHandQuantity;
+			miInvAdjustmentQtyScrap.Tag = QuantityAdjustType.ScrapQuantity;
 		}
 
 		#endregion

@@ -128,5 +128,9 @@ namespace ZALDETIA.SchedulerNET.Tests
         {
             return new List<Instruction> { new Instruction { Name = "CutLength", Value = CutLengths[PartID] } };
         }
+
+        public DataTable InventoryCounts;
+
+        public override DataTable GetInventoryCounts(bool IncludeClosed, bool IncludeConfirmed) { return InventoryCounts; }
     }
 }

@@ -10,6 +10,7 @@ namespace ZALDETIA.InventoryManager
     public class ForecastChartingData
     {
         public InventoryItem Item { get; set; }
+        public string PartCode { get; set; }
         public double CurrentQty { get; set; }
         public double ProdPastDue { get; set; }
         public double POPastDue { get; set; }

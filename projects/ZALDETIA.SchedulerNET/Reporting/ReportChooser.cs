@@ -19,6 +19,9 @@ namespace ZALDETIA.SchedulerNET
 
         public event OnPrintReportsHandler PrintReports;
         public event OnViewReportHandler ViewReport;
+        /// <summary>The selected report to view, for handlers that take it as an object.</summary>
+        public delegate void OnViewReportHandlerObject(object Report);
+        public event OnViewReportHandlerObject ViewReportObject;
         public event OnFaxReportsHandler FaxReports;
 
         private readonly CheckedListBox lstReports = new CheckedListBox { Dock = DockStyle.Fill, CheckOnClick = true };
@@ -87,6 +90,8 @@ namespace ZALDETIA.SchedulerNET
             ReportItem item = lstReports.SelectedItem as ReportItem;
             if (item != null && ViewReport != null)
                 ViewReport(item.Report);
+            if (item != null && ViewReportObject != null)
+                ViewReportObject(item.Report);
         }
 
         private class ReportItem

@@ -3039,7 +3039,7 @@ namespace ZALDETIA.ItemMasterControl
 
         private void tsmnuAdjustOnHand_Click(object sender, EventArgs e)
         {
-            OnAdjustInventory(QuantityAdjustType.OnHand);
+            OnAdjustInventory(QuantityAdjustType.OnHandQuantity);
         }
 
         private void tsmnuScrapQty_Click(object sender, EventArgs e)

@@ -99,7 +99,7 @@ namespace ZALDETIA.ItemMasterControl {
 			 m_oIcon = Icon;
 			 m_eAdjustmentType = QuantityAdjustmentType;
 
-			 if (m_eAdjustmentType == InventoryManager.QuantityAdjustType.OnHand)
+			 if (m_eAdjustmentType == InventoryManager.QuantityAdjustType.OnHandQuantity)
 			 {
 				 this.Text = "Adjust On-Hand quantity";
 				 this.lblCurrentQty.Text = "Current on-hand quantity:";
@@ -145,13 +145,13 @@ namespace ZALDETIA.ItemMasterControl {
                      this.cboLots.DataSource = m_oPurchaseLotsForItem;
 
                      string sRowFilter = "BranchID = '" + oItemLocation.BranchID.ToString() + "'";
-                     if (m_oInventoryItem.LotStockDepletionType == InventoryManager.LotStockDepletionType.FirstIn)
+                     if (m_oInventoryItem.LotStockDepletionType == InventoryManager.LotStockDepletionType.FIFO)
                      {
                          sRowFilter = sRowFilter + " AND " +
                                      "(FirstInUsed < ReceivedQty OR " +
                                      "ISNULL(FirstInUsed, 0) = 0) ";
                      }
-                     else if (m_oInventoryItem.LotStockDepletionType == InventoryManager.LotStockDepletionType.LastIn)
+                     else if (m_oInventoryItem.LotStockDepletionType == InventoryManager.LotStockDepletionType.LIFO)
                      {
                          sRowFilter = sRowFilter + " AND " +
                                          "(LastInUsed < ReceivedQty OR " +
@@ -541,7 +541,7 @@ namespace ZALDETIA.ItemMasterControl {
 			float conversionFactor = 1;
 			if (this.txtNew.Text.Trim() == "")
 			{
-				if (m_eAdjustmentType == InventoryManager.QuantityAdjustType.OnHand)
+				if (m_eAdjustmentType == InventoryManager.QuantityAdjustType.OnHandQuantity)
 				{
 					MessageBox.Show("An on hand quantity to adjust by must be entered.", "Quantity On Hand", MessageBoxButtons.OK);
 				}
@@ -560,7 +560,7 @@ namespace ZALDETIA.ItemMasterControl {
 					if (this.cboUnits.SelectedValue == null)
 					{
 						MessageBox.Show("A unit of measure must be specified.", 
-							(m_eAdjustmentType == InventoryManager.QuantityAdjustType.OnHand ? "Quantity On Hand" : "Scrap Quantity"), MessageBoxButtons.OK);
+							(m_eAdjustmentType == InventoryManager.QuantityAdjustType.OnHandQuantity ? "Quantity On Hand" : "Scrap Quantity"), MessageBoxButtons.OK);
 						return false;
 					}
 
@@ -574,7 +574,7 @@ namespace ZALDETIA.ItemMasterControl {
 
 			// If this item is lot controlled, and it's on hand we're adjusting, we need to make sure that 
 			// if we're decreasing the quantity for the lot, that new quantity for the lot isn't negative.
-			if ((m_IsLotControlled) && (m_eAdjustmentType == InventoryManager.QuantityAdjustType.OnHand))
+			if ((m_IsLotControlled) && (m_eAdjustmentType == InventoryManager.QuantityAdjustType.OnHandQuantity))
 			{
 				if (this.cboLots.SelectedValue == null)
 				{
@@ -639,7 +639,7 @@ namespace ZALDETIA.ItemMasterControl {
 			int iLotID = 0;
 			DateTime dtLotReceivedDate = System.DateTime.Now;
 
-			if ((m_IsLotControlled) && (m_eAdjustmentType == InventoryManager.QuantityAdjustType.OnHand))
+			if ((m_IsLotControlled) && (m_eAdjustmentType == InventoryManager.QuantityAdjustType.OnHandQuantity))
 			{		
 				iLotID = Convert.ToInt32(cboLots.SelectedValue);
 				DataRow[] foundRows = m_oPurchaseLotsForItem.Select("ID = " + iLotID.ToString() + " AND BranchID = " + oItemLocation.BranchID.ToString());

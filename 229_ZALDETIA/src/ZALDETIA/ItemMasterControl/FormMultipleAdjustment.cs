@@ -124,7 +124,7 @@ namespace ZALDETIA.ItemMasterControl
             }
 
             // Sub Locations aren't tracked on scrap inventory
-            chSubLocation.Visible = m_eQuantityAdjustType == QuantityAdjustType.OnHand;
+            chSubLocation.Visible = m_eQuantityAdjustType == QuantityAdjustType.OnHandQuantity;
 
             this.chSubLocation.ValueMember = "SubLocationIDValue";
             this.chSubLocation.DisplayMember = "Name";
@@ -398,7 +398,7 @@ namespace ZALDETIA.ItemMasterControl
         /// </summary>
         private void SetupGrid()
         {
-            chPurchaseLotID.Visible = m_oSchedulerConfig.EnableAdvancedLotControl && m_eQuantityAdjustType == QuantityAdjustType.OnHand;
+            chPurchaseLotID.Visible = m_oSchedulerConfig.EnableAdvancedLotControl && m_eQuantityAdjustType == QuantityAdjustType.OnHandQuantity;
 
             // The last visible column fills the remaining width. ProcessCmdKey in
             // MultipleAdjustmentDataGridView picks the same column to wrap to the next row, so
@@ -410,7 +410,7 @@ namespace ZALDETIA.ItemMasterControl
             else
                 chCurQtyOnHand.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
 
-            if (m_eQuantityAdjustType == QuantityAdjustType.Scrap)
+            if (m_eQuantityAdjustType == QuantityAdjustType.ScrapQuantity)
             {
                 this.chCurQtyOnHand.HeaderText = "Current Scrap Quantity";
                 this.Text = this.Text + " - Scrap";
@@ -650,7 +650,7 @@ namespace ZALDETIA.ItemMasterControl
                     }
 
                     if (oRow["IsLotControlled"] != DBNull.Value && Convert.ToBoolean(oRow["IsLotControlled"])
-                        && m_eQuantityAdjustType == QuantityAdjustType.OnHand)
+                        && m_eQuantityAdjustType == QuantityAdjustType.OnHandQuantity)
                     {
                         // A lot is required only for lot-controlled items on on-hand adjustments.
                         if (oRow["PurchaseLotID"] == DBNull.Value)
@@ -823,7 +823,7 @@ namespace ZALDETIA.ItemMasterControl
 
             m_ReadyToAcceptKey = Enabled;
 
-            if (m_eQuantityAdjustType == QuantityAdjustType.OnHand)
+            if (m_eQuantityAdjustType == QuantityAdjustType.OnHandQuantity)
             {
                 // Get all the subLocations for the current location
                 this.chSubLocation.Items.Clear();
@@ -1154,7 +1154,7 @@ namespace ZALDETIA.ItemMasterControl
 
                     if (item != null)
                     {
-                        if (m_eQuantityAdjustType == QuantityAdjustType.OnHand)
+                        if (m_eQuantityAdjustType == QuantityAdjustType.OnHandQuantity)
                             dgvAdjustments.CurrentRow.Cells["chCurQtyOnHand"].Value = GetQuantityOnHand(m_oItemLocation.BranchID, item);
                         else
                             dgvAdjustments.CurrentRow.Cells["chCurQtyOnHand"].Value = GetScrapQuantity(m_oItemLocation.BranchID, item);
