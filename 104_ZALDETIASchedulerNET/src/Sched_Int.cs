@@ -243,6 +243,7 @@ namespace ZALDETIA.SchedulerNET
         _Destination = 4,
         Location = Both,
         Assembly = 5,
+        OpenForBusiness = 6,
     }
 
     /// <summary>

@@ -834,7 +834,7 @@ namespace ZALDETIA.TransactionControl
         private JournalPreferences LoadPreference()
         {
             JournalPreferences oJournalPreferences = new JournalPreferences();
-            ScanPreferencesList oScanPreferences = m_oDataAccess.LoadPreferencesScanning(ScanPreferencesEnum.Journal, m_oConfig.ApplicationPath);
+            ScanPreferencesList oScanPreferences = m_oDataAccess.LoadPreferencesScanning(ScanPreferencesEnum.ScanFilterJournal);
             ScanPreferences oPref;
             string[] intList;
             // A malformed stored value (a bad int, date or enum) ends reading at that point.
@@ -903,7 +903,7 @@ namespace ZALDETIA.TransactionControl
         private void SavePreferences()
         {
             ScanPreferencesList oScanPreferences = new ScanPreferencesList();
-            oScanPreferences.ScanPreferencesEnum = ScanPreferencesEnum.Journal;
+            oScanPreferences.ScanPreferencesEnum = ScanPreferencesEnum.ScanFilterJournal;
             string value = string.Empty;
             bool bFirstValue = false;
             // The doc types are written as a comma-separated list of ints, for example "-1" or
@@ -954,7 +954,7 @@ namespace ZALDETIA.TransactionControl
             oPref.Value = Convert.ToInt32(m_oCurrentJournalPreferences.LocationFilter).ToString();
             oScanPreferences.Add(oPref);
 
-            m_oDataAccess.SavePreferencesScanning(oScanPreferences, m_oConfig.ApplicationPath);
+            m_oDataAccess.SavePreferencesScanning(oScanPreferences);
         }
 
         private void GetSerializationForListViewItem(ref XmlWriter writer, ListViewItem lvi)
@@ -1202,10 +1202,10 @@ namespace ZALDETIA.TransactionControl
             {
                 string path = string.Empty;
                 path = typeof(TransactionControl).Assembly.Location;
-                path = path.Substring(0, path.LastIndexOf("\\"));
+                path = Path.GetDirectoryName(path);
                 // The report data goes to a uniquely named XML file next to this assembly. It is
                 // deleted after the report dialog closes.
-                path = path + "\\" + System.Guid.NewGuid().ToString() + ".xml";
+                path = Path.Combine(path, System.Guid.NewGuid().ToString() + ".xml");
 
                 // Place the search blob into an xml file
                 System.IO.StreamWriter sw = new System.IO.StreamWriter(path, false);
@@ -1213,8 +1213,8 @@ namespace ZALDETIA.TransactionControl
                 sw.Flush();
                 sw.Close();
 
-                SchedulerActiveReportTypes enumTemp = SchedulerActiveReportTypes.InventoryTransactionsReport;
-                ArrayList oAvailableReports = m_oDataAccess.GetReports(enumTemp, oClsAppObj.User);
+                SchedulerActiveReportTypes enumTemp = SchedulerActiveReportTypes.InventoryJournal;
+                ArrayList oAvailableReports = m_oDataAccess.GetAllScheduleActiveReports(true, oClsAppObj.User, enumTemp);
                 Reporting Reports = new Reporting(m_oDataAccess, path, oClsAppObj.User);
                 ReportChooser ReportForm = new ReportChooser(oAvailableReports);
                 ReportForm.PrintReports += new ReportChooser.OnPrintReportsHandler(Reports.PrintReports);

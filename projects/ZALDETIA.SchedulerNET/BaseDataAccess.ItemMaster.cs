@@ -44,6 +44,12 @@ namespace ZALDETIA.SchedulerNET
             Execute("DeleteInventoryCount", "@InventoryCountID", InventoryCountID);
         }
 
+        /// <summary>The adjustment reason of that name (null when there is none).</summary>
+        public virtual ZALDETIA.InventoryManager.VarianceType GetReason(string VarianceName)
+        {
+            return GetAllReason().Find(reason => reason.VarianceName == VarianceName);
+        }
+
         /// <summary>The transfer's header row as its printed form shows it.</summary>
         public virtual DataTable GetInventoryTransferForPrinting(int InventoryTransferID)
         {

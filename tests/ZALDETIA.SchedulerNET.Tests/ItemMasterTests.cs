@@ -1,7 +1,11 @@
 using System;
 using System.Data;
 using System.Windows.Forms;
+using System.Collections.Generic;
+using ZALDETIA.Controls.VirtualListView;
+using ZALDETIA.InventoryManager;
 using InventoryCountUI;
+using ZALDETIA.ItemMasterControl;
 using Xunit;
 
 namespace ZALDETIA.SchedulerNET.Tests
@@ -37,6 +41,62 @@ namespace ZALDETIA.SchedulerNET.Tests
 
                 Assert.Equal(1, counts.Count);
                 Assert.Equal("Running", ((DataRowView)counts[0])["Name"]);
+            }
+        }
+
+        private static InventoryTransaction Transaction(InventoryTransactionDocType Type, string Reason, double OnHand, double Available)
+        {
+            return new InventoryTransaction { DocumentType = Type, Reason = Reason, OnHandQuantity = OnHand, AvailableQuantity = Available, ChangedDate = DateTime.Today, Branch = "Main" };
+        }
+
+        [Fact]
+        public void TheItemMastersJournalSplitsEachChangeIntoItsFieldAndBeforeAndAfterValues()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            data.Journal.Add(Transaction(InventoryTransactionDocType.ItemMaster, "Description changed from Hinge to Brass hinge", 0, 0));
+            data.Journal.Add(Transaction(InventoryTransactionDocType.ItemMaster, "Main: Reorder point changed from 5 to 10", 0, 0));
+            data.Journal.Add(Transaction(InventoryTransactionDocType.ItemMaster, "Standard cost updated", 0, 0));
+
+            using (TransactionControl.TransactionControl control = new TransactionControl.TransactionControl(data, data.SchedulerConfiguration, null, 42, 0, true))
+            {
+                VirtualListView list = Find<VirtualListView>(control, "listTransactions");
+                Dictionary<string, string[]> rows = new Dictionary<string, string[]>();
+                for (int i = 0; i < 3; i++)
+                {
+                    ListViewItem row = list.Items[i];
+                    rows[row.SubItems[2].Text] = new[] { row.SubItems[3].Text, row.SubItems[5].Text, row.SubItems[6].Text };
+                }
+
+                Assert.Equal("journal of item 42 types " + (int)InventoryTransactionDocType.ItemMaster, data.Writes[0]);
+                Assert.Equal(new[] { "Description", "Hinge", "Brass hinge" }, rows["Description changed from Hinge to Brass hinge"]);
+                Assert.Equal(new[] { "Reorder point", "5", "10" }, rows["Main: Reorder point changed from 5 to 10"]);
+                Assert.Equal(new[] { "Standard cost", "", "" }, rows["Standard cost updated"]);
+            }
+        }
+
+        [Fact]
+        public void AMultipleAdjustmentPostsEachRowAtTheLocationTakingASubtractionOffAndAScrapReasonAsScrap()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            data.Reasons.Add(new VarianceType { VarianceTypeID = 11, VarianceName = "Damaged", AdjustScrap = true });
+            data.Reasons.Add(new VarianceType { VarianceTypeID = 12, VarianceName = "Found" });
+            foreach (string code in new[] { "HINGE", "BOLT" })
+            {
+                InventoryItem item = new InventoryItem { Code = code };
+                item.ItemLocations.Add(new ItemLocation { BranchID = 3 });
+                data.Items[code] = item;
+            }
+
+            using (FormMultipleAdjustment form = new FormMultipleAdjustment(data, null, new ItemLocation { BranchID = 3, Branch = "Main" }, QuantityAdjustType.OnHandQuantity, null))
+            {
+                form.Show();
+                DataTable rows = (DataTable)Find<DataGridView>(form, "dgvAdjustments").DataSource;
+                rows.Rows[0].ItemArray = new object[] { "HINGE", "Subtract", "Damaged", "4", DBNull.Value, "10", DBNull.Value, false, 7, DBNull.Value, DBNull.Value };
+                rows.Rows.Add("BOLT", "Add", "Found", "2.5", DBNull.Value, "1", DBNull.Value, false, 8, DBNull.Value, DBNull.Value);
+                Find<Button>(form, "btnAccept").PerformClick();
+
+                Assert.Equal(new[] { "adjust item 7 at 3 by -4 OnHandQuantity for Damaged (11) scrap", "adjust item 8 at 3 by 2.5 OnHandQuantity for Found (12)" }, data.Writes);
+                Assert.Equal(DialogResult.OK, form.DialogResult);
             }
         }
     }

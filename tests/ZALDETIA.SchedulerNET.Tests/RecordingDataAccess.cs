@@ -132,5 +132,32 @@ namespace ZALDETIA.SchedulerNET.Tests
         public DataTable InventoryCounts;
 
         public override DataTable GetInventoryCounts(bool IncludeClosed, bool IncludeConfirmed) { return InventoryCounts; }
+
+        public List<ZALDETIA.InventoryManager.ITransaction> Journal = new List<ZALDETIA.InventoryManager.ITransaction>();
+
+        public override List<ZALDETIA.InventoryManager.ITransaction> GetAllJournalEntries(int ItemID, int BranchID, List<int> DocTypes, System.Collections.Hashtable Filter, int PageSize,
+            ref int PageNumLoaded, int CurrentPage, DataSet Cache, ref bool HasPrevious, ref bool HasNext, string DocumentNumber,
+            string Reason, string SubLocation, string UserName, string LotNumber, int LocationFilter)
+        {
+            Writes.Add("journal of item " + ItemID + " types " + string.Join(",", DocTypes));
+            return Journal;
+        }
+
+        public override ZALDETIA.InventoryManager.InventoryItem GetInventoryItem(int ItemMasterID) { return null; }
+
+        public List<ZALDETIA.InventoryManager.VarianceType> Reasons = new List<ZALDETIA.InventoryManager.VarianceType>();
+        public Dictionary<string, ZALDETIA.InventoryManager.InventoryItem> Items = new Dictionary<string, ZALDETIA.InventoryManager.InventoryItem>();
+
+        public override List<ZALDETIA.InventoryManager.VarianceType> GetAllReason() { return Reasons; }
+
+        public override ZALDETIA.InventoryManager.InventoryItem GetInventoryItemByCode(string Code) { return Items.ContainsKey(Code) ? Items[Code] : null; }
+
+        public override List<SubLocation> GetSubLocationsSorted(int LocationID) { return new List<SubLocation>(); }
+
+        public override void AdjustInventory(double AdjustBy, ZALDETIA.InventoryManager.QuantityAdjustType AdjustType, ZALDETIA.InventoryManager.ItemLocation Location,
+            bool IsLotControlled, int LotID, bool AdjustScrap, DateTime StartDate, string ReasonName, int ReasonID, ZALDETIA.InventoryManager.UpdateSubLocationInfo SubLocationInfo)
+        {
+            Writes.Add("adjust item " + Location.ItemMasterID + " at " + Location.BranchID + " by " + AdjustBy + " " + AdjustType + " for " + ReasonName + " (" + ReasonID + ")" + (AdjustScrap ? " scrap" : ""));
+        }
     }
 }

@@ -421,8 +421,8 @@ namespace ZALDETIA.ItemMasterControl
             // Setup the Adjust Type Column
             List<string> adjTypes = new List<string>();
             // Adjustment types are stored and compared as enum names.
-            adjTypes.Add(AdjustmentType.Increase.ToString());
-            adjTypes.Add(AdjustmentType.Decrease.ToString());
+            adjTypes.Add(QuantityAdjustmentDirection.Add.ToString());
+            adjTypes.Add(QuantityAdjustmentDirection.Subtract.ToString());
             this.chAdjustmentType.DataSource = adjTypes;
 
             // Setup Reason Column
@@ -659,7 +659,7 @@ namespace ZALDETIA.ItemMasterControl
                             message.AppendLine("Part " + oRow["PartNo"].ToString() + " does not have a lot selected.");
                         }
                         else
-                            if (oRow["AdjType"].ToString() == AdjustmentType.Decrease.ToString()
+                            if (oRow["AdjType"].ToString() == QuantityAdjustmentDirection.Subtract.ToString()
                                 && IsNumeric(oRow["Quantity"].ToString()))
                             {
                                 // If the current stock quantity is less than the difference between the quantity
@@ -744,7 +744,7 @@ namespace ZALDETIA.ItemMasterControl
                 }
             }
 
-            if (adjType == AdjustmentType.Decrease.ToString())
+            if (adjType == QuantityAdjustmentDirection.Subtract.ToString())
                 adjustQty = 0 - adjustQty;	// -(positive) qty is inventory decreased
 
             //Is the quantity being entered less than 0 for a reason that adjusts scrap?
@@ -784,7 +784,7 @@ namespace ZALDETIA.ItemMasterControl
         {
             System.Data.DataRow Record = this.m_oRecords.NewRow();
             // A default keeps AdjType non-empty, which is why the blank-row check ignores it.
-            Record["AdjType"] = AdjustmentType.Increase.ToString();   // Default to an adjustment type
+            Record["AdjType"] = QuantityAdjustmentDirection.Add.ToString();   // Default to an adjustment type
             this.m_oRecords.Rows.Add(Record);
         }
 
@@ -909,7 +909,7 @@ namespace ZALDETIA.ItemMasterControl
         {
             foreach (DataGridViewRow r in dgvAdjustments.Rows)
             {
-                if (r.Cells["chAdjustmentType"].Value.ToString() == AdjustmentType.Decrease.ToString())
+                if (r.Cells["chAdjustmentType"].Value.ToString() == QuantityAdjustmentDirection.Subtract.ToString())
                 {
                     r.DefaultCellStyle.BackColor = Color.Red;
                     r.DefaultCellStyle.ForeColor = Color.White;
@@ -1032,10 +1032,9 @@ namespace ZALDETIA.ItemMasterControl
             {
                 string assemblyPath = String.Empty;
                 assemblyPath = typeof(FormMultipleAdjustment).Assembly.Location;
-                // Cuts at the last backslash to get the assembly's folder.
-                assemblyPath = assemblyPath.Substring(0, assemblyPath.LastIndexOf(@"\"));
+                assemblyPath = Path.GetDirectoryName(assemblyPath);
 
-                string xmlPath = assemblyPath + @"\" + System.Guid.NewGuid().ToString() + ".xml";
+                string xmlPath = Path.Combine(assemblyPath, System.Guid.NewGuid().ToString() + ".xml");
                 StreamWriter sw = new StreamWriter(xmlPath, false);
 
                 using (new ViewPerformanceTimer("Print", "Finished generating report XML for multiple adjustment"))
@@ -1052,10 +1051,10 @@ namespace ZALDETIA.ItemMasterControl
                 // Otherwise, create a new User.
                 clsUser oUser = GetUserOrCreateNewUserWithNameAndMachineID();
 
-                SchedulerActiveReportTypes type = SchedulerActiveReportTypes.MultipleInventoryAdjustments;
-                ArrayList arrReports = this.m_oDataAccess.GetReports(type, oUser);
+                SchedulerActiveReportTypes type = SchedulerActiveReportTypes.InventoryAdjustment;
+                ArrayList arrReports = this.m_oDataAccess.GetAllScheduleActiveReports(true, oUser, type);
 
-                Reporting oReport = new Reporting(this.m_oDataAccess, xmlPath, oUser);
+                TransactionControl.Reporting oReport = new TransactionControl.Reporting(this.m_oDataAccess, xmlPath, oUser);
                 ReportChooser oChooser = new ReportChooser(arrReports);
 
                 oChooser.PrintReports += new ReportChooser.OnPrintReportsHandler(oReport.PrintReports);
@@ -1180,7 +1179,7 @@ namespace ZALDETIA.ItemMasterControl
                 }
                 else if (dgvAdjustments.CurrentCell.ColumnIndex == this.chAdjustmentType.Index)
                 {
-                    if (dgvAdjustments.CurrentCell.Value.ToString() == AdjustmentType.Decrease.ToString())
+                    if (dgvAdjustments.CurrentCell.Value.ToString() == QuantityAdjustmentDirection.Subtract.ToString())
                     {
                         dgvAdjustments.CurrentRow.DefaultCellStyle.BackColor = Color.Red;
                         dgvAdjustments.CurrentRow.DefaultCellStyle.ForeColor = Color.White;
@@ -1457,12 +1456,12 @@ namespace ZALDETIA.ItemMasterControl
                     {
                         if (CurrentCell.ColumnIndex == this.m_oParentForm.chAdjustmentType.Index)
                         {
-                            if (CurrentCell.Value.ToString() == AdjustmentType.Increase.ToString())
+                            if (CurrentCell.Value.ToString() == QuantityAdjustmentDirection.Add.ToString())
                             {
                                 CurrentRow.DefaultCellStyle.BackColor = Color.Red;
                                 CurrentRow.DefaultCellStyle.ForeColor = Color.White;
                             }
-                            else if (CurrentCell.Value.ToString() == AdjustmentType.Decrease.ToString())
+                            else if (CurrentCell.Value.ToString() == QuantityAdjustmentDirection.Subtract.ToString())
                             {
                                 CurrentRow.DefaultCellStyle.BackColor = Color.White;
                                 CurrentRow.DefaultCellStyle.ForeColor = Color.Black;
