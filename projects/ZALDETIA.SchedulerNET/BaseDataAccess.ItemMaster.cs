@@ -50,6 +50,18 @@ namespace ZALDETIA.SchedulerNET
             return GetAllReason().Find(reason => reason.VarianceName == VarianceName);
         }
 
+        /// <summary>The item's costs through time (cost method, cost, effective date, who changed it), newest first.</summary>
+        public virtual DataTable GetItemMasterCostHistory(int ItemMasterID)
+        {
+            return Query("GetItemMasterCostHistory", "@ItemMasterID", ItemMasterID);
+        }
+
+        /// <summary>The container's journal: the moves and quantity changes SaveContainerTransaction recorded, newest first.</summary>
+        public virtual List<ZALDETIA.InventoryManager.ContainerTransaction> GetContainerTransaction(int ContainerID)
+        {
+            return FillList<ZALDETIA.InventoryManager.ContainerTransaction>(Query("GetContainerTransaction", "@ContainerID", ContainerID));
+        }
+
         /// <summary>The transfer's header row as its printed form shows it.</summary>
         public virtual DataTable GetInventoryTransferForPrinting(int InventoryTransferID)
         {

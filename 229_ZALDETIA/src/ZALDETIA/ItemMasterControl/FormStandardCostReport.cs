@@ -692,7 +692,7 @@ namespace ZALDETIA.ItemMasterControl
             //gotta add some extra width to the range, called magic numbers because 
             // these are defaults that seem to work well.  There is a graph setting for this
             //but the cost history graph just didn't respond to it.  Wanted to line up the xvalues withh axis
-            zp.XAxis.Scale.Min = new XDate(minDateRange.Year, minDateRange.Month, minDateRange.Day) - 50;
+            zp.XAxis.Scale.Min = new XDate(minDateRange.Year, minDateRange.Month, minDateRange.Day) - 50.0;
             zp.XAxis.Scale.Max = new XDate(maxDateRange.Year, maxDateRange.Month, maxDateRange.Day) + 50;
         }
 
