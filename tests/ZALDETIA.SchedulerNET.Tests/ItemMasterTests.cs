@@ -99,5 +99,28 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(DialogResult.OK, form.DialogResult);
             }
         }
+
+        [Fact]
+        public void AJournalPageAlreadyLoadedIsReadFromTheCacheWithThePagesBeforeAndAfterIt()
+        {
+            DataSet cache = new DataSet();
+            DataTable rows = cache.Tables.Add("InventoryTransaction");
+            rows.Columns.Add("TransactionID", typeof(int));
+            for (int i = 1; i <= 25; i++)
+                rows.Rows.Add(i);
+            BaseDataAccess data = new BaseDataAccess();
+            int loaded = 3;
+            bool previous = false, next = false;
+
+            List<ITransaction> page = data.GetAllJournalEntries(1, 0, new List<int> { -1 }, null, 10, ref loaded, 2, cache, ref previous, ref next, "", "", "", "", "", 0);
+            Assert.Equal(11, page[0].TransactionID);
+            Assert.Equal(10, page.Count);
+            Assert.True(previous);
+            Assert.True(next);
+
+            page = data.GetAllJournalEntries(1, 0, new List<int> { -1 }, null, 10, ref loaded, 3, cache, ref previous, ref next, "", "", "", "", "", 0);
+            Assert.Equal(5, page.Count);
+            Assert.False(next);
+        }
     }
 }
