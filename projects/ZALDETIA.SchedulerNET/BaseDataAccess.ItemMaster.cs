@@ -62,6 +62,13 @@ namespace ZALDETIA.SchedulerNET
             return FillList<ZALDETIA.InventoryManager.ContainerTransaction>(Query("GetContainerTransaction", "@ContainerID", ContainerID));
         }
 
+        /// <summary>The vendors whose number, name and contact start with the texts given (an empty text matches any).</summary>
+        public virtual List<ZALDETIA.InventoryManager.VendorSearchView> SearchVendor(ZALDETIA.InventoryManager.VendorSearchData Search)
+        {
+            return FillList<ZALDETIA.InventoryManager.VendorSearchView>(Query("SearchVendor", "@VendorNumber", Search.VendorNumber,
+                "@Name", Search.Name, "@ContactName", Search.ContactName));
+        }
+
         /// <summary>The transfer's header row as its printed form shows it.</summary>
         public virtual DataTable GetInventoryTransferForPrinting(int InventoryTransferID)
         {

@@ -1,5 +1,6 @@
 using System;
 using System.Data;
+using System.Linq;
 using System.Windows.Forms;
 using System.Collections.Generic;
 using ZALDETIA.Controls.VirtualListView;
@@ -121,6 +122,29 @@ namespace ZALDETIA.SchedulerNET.Tests
             page = data.GetAllJournalEntries(1, 0, new List<int> { -1 }, null, 10, ref loaded, 3, cache, ref previous, ref next, "", "", "", "", "", 0);
             Assert.Equal(5, page.Count);
             Assert.False(next);
+        }
+
+        [Fact]
+        public void TheVendorSearchListsTheVendorsFoundAndHandsBackTheChosenOnesIDs()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            data.Vendors.Add(new VendorSearchView { ID = 5, VendorNumber = "V-5", Name = "Acme Glass", ContactName = "", City = "Dayton", State = "OH", VendorTermCode = "NET30" });
+            data.Vendors.Add(new VendorSearchView { ID = 9, VendorNumber = "", Name = "Acme Hardware", ContactName = "Lee", City = "", State = "", VendorTermCode = "" });
+
+            using (FormVendorSearch form = new FormVendorSearch(null, data))
+            {
+                form.Show();
+                Find<TextBox>(form, "textName").Text = "Acme";
+                Find<Button>(form, "butSearch").PerformClick();
+                ListView list = Find<ListView>(form, "listSearch");
+                list.Items[1].Selected = true;
+                Find<Button>(form, "butOpen").PerformClick();
+
+                Assert.Equal("vendors named Acme", data.Writes[0]);
+                Assert.Equal(new[] { "V-5", "Acme Glass", "", "Dayton", "OH", "NET30" }, list.Items[0].SubItems.Cast<ListViewItem.ListViewSubItem>().Select(item => item.Text));
+                Assert.Equal(new List<int> { 9 }, form.SelectedItemIDs);
+                Assert.Equal(DialogResult.OK, form.DialogResult);
+            }
         }
     }
 }

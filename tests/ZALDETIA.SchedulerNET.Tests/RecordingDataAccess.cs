@@ -159,5 +159,13 @@ namespace ZALDETIA.SchedulerNET.Tests
         {
             Writes.Add("adjust item " + Location.ItemMasterID + " at " + Location.BranchID + " by " + AdjustBy + " " + AdjustType + " for " + ReasonName + " (" + ReasonID + ")" + (AdjustScrap ? " scrap" : ""));
         }
+
+        public List<ZALDETIA.InventoryManager.VendorSearchView> Vendors = new List<ZALDETIA.InventoryManager.VendorSearchView>();
+
+        public override List<ZALDETIA.InventoryManager.VendorSearchView> SearchVendor(ZALDETIA.InventoryManager.VendorSearchData Search)
+        {
+            Writes.Add("vendors named " + Search.Name);
+            return Vendors;
+        }
     }
 }
