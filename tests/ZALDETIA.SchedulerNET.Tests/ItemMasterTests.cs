@@ -1,0 +1,150 @@
+using System;
+using System.Data;
+using System.Linq;
+using System.Windows.Forms;
+using System.Collections.Generic;
+using ZALDETIA.Controls.VirtualListView;
+using ZALDETIA.InventoryManager;
+using InventoryCountUI;
+using ZALDETIA.ItemMasterControl;
+using Xunit;
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    public class ItemMasterTests
+    {
+        private static T Find<T>(Control parent, string name) where T : Control
+        {
+            return (T)parent.Controls.Find(name, true)[0];
+        }
+
+        [Fact]
+        public void TheInventoryCountsListShowsOnlyTheOpenCountsRunningToday()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            data.InventoryCounts = new DataTable();
+            foreach (string column in new[] { "InventoryCountID", "Name" })
+                data.InventoryCounts.Columns.Add(column, column == "Name" ? typeof(string) : typeof(int));
+            data.InventoryCounts.Columns.Add("StartDate", typeof(DateTime));
+            data.InventoryCounts.Columns.Add("EndDate", typeof(DateTime));
+            foreach (string column in new[] { "Closed", "ExceedsTolerance", "HasUncountedParts" })
+                data.InventoryCounts.Columns.Add(column, typeof(bool));
+            DateTime today = DateTime.Today;
+            data.InventoryCounts.Rows.Add(1, "Running", today.AddDays(-1), today.AddDays(1), false, false, false);
+            data.InventoryCounts.Rows.Add(2, "Ended", today.AddDays(-9), today.AddDays(-2), false, false, false);
+            data.InventoryCounts.Rows.Add(3, "Closed", today.AddDays(-1), today.AddDays(1), true, false, false);
+
+            using (ctrlInventoryCounts control = new ctrlInventoryCounts())
+            {
+                control.Initialize(data, null);
+                DataGridView grid = Find<DataGridView>(control, "dgvCount");
+                BindingSource counts = (BindingSource)grid.DataSource;
+
+                Assert.Equal(1, counts.Count);
+                Assert.Equal("Running", ((DataRowView)counts[0])["Name"]);
+            }
+        }
+
+        private static InventoryTransaction Transaction(InventoryTransactionDocType Type, string Reason, double OnHand, double Available)
+        {
+            return new InventoryTransaction { DocumentType = Type, Reason = Reason, OnHandQuantity = OnHand, AvailableQuantity = Available, ChangedDate = DateTime.Today, Branch = "Main" };
+        }
+
+        [Fact]
+        public void TheItemMastersJournalSplitsEachChangeIntoItsFieldAndBeforeAndAfterValues()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            data.Journal.Add(Transaction(InventoryTransactionDocType.ItemMaster, "Description changed from Hinge to Brass hinge", 0, 0));
+            data.Journal.Add(Transaction(InventoryTransactionDocType.ItemMaster, "Main: Reorder point changed from 5 to 10", 0, 0));
+            data.Journal.Add(Transaction(InventoryTransactionDocType.ItemMaster, "Standard cost updated", 0, 0));
+
+            using (TransactionControl.TransactionControl control = new TransactionControl.TransactionControl(data, data.SchedulerConfiguration, null, 42, 0, true))
+            {
+                VirtualListView list = Find<VirtualListView>(control, "listTransactions");
+                Dictionary<string, string[]> rows = new Dictionary<string, string[]>();
+                for (int i = 0; i < 3; i++)
+                {
+                    ListViewItem row = list.Items[i];
+                    rows[row.SubItems[2].Text] = new[] { row.SubItems[3].Text, row.SubItems[5].Text, row.SubItems[6].Text };
+                }
+
+                Assert.Equal("journal of item 42 types " + (int)InventoryTransactionDocType.ItemMaster, data.Writes[0]);
+                Assert.Equal(new[] { "Description", "Hinge", "Brass hinge" }, rows["Description changed from Hinge to Brass hinge"]);
+                Assert.Equal(new[] { "Reorder point", "5", "10" }, rows["Main: Reorder point changed from 5 to 10"]);
+                Assert.Equal(new[] { "Standard cost", "", "" }, rows["Standard cost updated"]);
+            }
+        }
+
+        [Fact]
+        public void AMultipleAdjustmentPostsEachRowAtTheLocationTakingASubtractionOffAndAScrapReasonAsScrap()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            data.Reasons.Add(new VarianceType { VarianceTypeID = 11, VarianceName = "Damaged", AdjustScrap = true });
+            data.Reasons.Add(new VarianceType { VarianceTypeID = 12, VarianceName = "Found" });
+            foreach (string code in new[] { "HINGE", "BOLT" })
+            {
+                InventoryItem item = new InventoryItem { Code = code };
+                item.ItemLocations.Add(new ItemLocation { BranchID = 3 });
+                data.Items[code] = item;
+            }
+
+            using (FormMultipleAdjustment form = new FormMultipleAdjustment(data, null, new ItemLocation { BranchID = 3, Branch = "Main" }, QuantityAdjustType.OnHandQuantity, null))
+            {
+                form.Show();
+                DataTable rows = (DataTable)Find<DataGridView>(form, "dgvAdjustments").DataSource;
+                rows.Rows[0].ItemArray = new object[] { "HINGE", "Subtract", "Damaged", "4", DBNull.Value, "10", DBNull.Value, false, 7, DBNull.Value, DBNull.Value };
+                rows.Rows.Add("BOLT", "Add", "Found", "2.5", DBNull.Value, "1", DBNull.Value, false, 8, DBNull.Value, DBNull.Value);
+                Find<Button>(form, "btnAccept").PerformClick();
+
+                Assert.Equal(new[] { "adjust item 7 at 3 by -4 OnHandQuantity for Damaged (11) scrap", "adjust item 8 at 3 by 2.5 OnHandQuantity for Found (12)" }, data.Writes);
+                Assert.Equal(DialogResult.OK, form.DialogResult);
+            }
+        }
+
+        [Fact]
+        public void AJournalPageAlreadyLoadedIsReadFromTheCacheWithThePagesBeforeAndAfterIt()
+        {
+            DataSet cache = new DataSet();
+            DataTable rows = cache.Tables.Add("InventoryTransaction");
+            rows.Columns.Add("TransactionID", typeof(int));
+            for (int i = 1; i <= 25; i++)
+                rows.Rows.Add(i);
+            BaseDataAccess data = new BaseDataAccess();
+            int loaded = 3;
+            bool previous = false, next = false;
+
+            List<ITransaction> page = data.GetAllJournalEntries(1, 0, new List<int> { -1 }, null, 10, ref loaded, 2, cache, ref previous, ref next, "", "", "", "", "", 0);
+            Assert.Equal(11, page[0].TransactionID);
+            Assert.Equal(10, page.Count);
+            Assert.True(previous);
+            Assert.True(next);
+
+            page = data.GetAllJournalEntries(1, 0, new List<int> { -1 }, null, 10, ref loaded, 3, cache, ref previous, ref next, "", "", "", "", "", 0);
+            Assert.Equal(5, page.Count);
+            Assert.False(next);
+        }
+
+        [Fact]
+        public void TheVendorSearchListsTheVendorsFoundAndHandsBackTheChosenOnesIDs()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            data.Vendors.Add(new VendorSearchView { ID = 5, VendorNumber = "V-5", Name = "Acme Glass", ContactName = "", City = "Dayton", State = "OH", VendorTermCode = "NET30" });
+            data.Vendors.Add(new VendorSearchView { ID = 9, VendorNumber = "", Name = "Acme Hardware", ContactName = "Lee", City = "", State = "", VendorTermCode = "" });
+
+            using (FormVendorSearch form = new FormVendorSearch(null, data))
+            {
+                form.Show();
+                Find<TextBox>(form, "textName").Text = "Acme";
+                Find<Button>(form, "butSearch").PerformClick();
+                ListView list = Find<ListView>(form, "listSearch");
+                list.Items[1].Selected = true;
+                Find<Button>(form, "butOpen").PerformClick();
+
+                Assert.Equal("vendors named Acme", data.Writes[0]);
+                Assert.Equal(new[] { "V-5", "Acme Glass", "", "Dayton", "OH", "NET30" }, list.Items[0].SubItems.Cast<ListViewItem.ListViewSubItem>().Select(item => item.Text));
+                Assert.Equal(new List<int> { 9 }, form.SelectedItemIDs);
+                Assert.Equal(DialogResult.OK, form.DialogResult);
+            }
+        }
+    }
+}
