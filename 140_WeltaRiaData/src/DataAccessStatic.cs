@@ -35,9 +35,9 @@ namespace WeltaRia.Data
     {
       if (File.Exists(basePath + @"\Inject.dat"))
       {
-        return PKDataMethods.Injected;
+        return PKDataMethods.PKGeneratedQAMethod;
       }
-      return PKDataMethods.Database;
+      return PKDataMethods.PKDLLDataMethod;
     }
 
     /// <summary>

@@ -34,11 +34,11 @@ namespace WeltaRia.Data
                 {
                     switch (ePKDataMethod)
                     {
-                        case PKDataMethods.Dimensions:
+                        case PKDataMethods.PKDLLDataMethod:
                             this.LoadWindowGroupDimensions(oWindowGroup);
                             break;
 
-                        case PKDataMethods.QuestionAnswer:
+                        case PKDataMethods.PKGeneratedQAMethod:
                             DataAccessStatic.LoadWindowGroupPKGeneratedQA(oWindowGroup);
                             break;
 
@@ -240,7 +240,7 @@ namespace WeltaRia.Data
                 {
                     switch (ePKDataMethod)
                     {
-                        case PKDataMethods.Dimensions:
+                        case PKDataMethods.PKDLLDataMethod:
                             //LOAD WRAPPING Q
                             //Question Cache
                             if (m_WrapQACache == null)
@@ -265,7 +265,7 @@ namespace WeltaRia.Data
                             mwgMWG.WrappingDLL.QuestionGroups = (QuestionGroupList)oQuestions.Clone();
                             break;
 
-                        case PKDataMethods.QuestionAnswer:
+                        case PKDataMethods.PKGeneratedQAMethod:
                             DataAccessStatic.LoadWrappingPKGeneratedQA(mwgMWG.WrappingDLL, m_oAppConfig);
                             break;
 

@@ -10,12 +10,21 @@ namespace ZALDETIA.LocalDataAccess
 {
     /// <summary>
     /// What 016's CallConfigurator asks of the local store: the PK versions installed on this machine
-    /// (the Configurators and Versions tables; each version's folder is its WorkingPath), their brands (BrandVersions), the PK vendors and the clients.
+    /// (the Configurators and Versions tables; each version's folder is its WorkingPath, its local database type and compiled PK type), their brands (BrandVersions), the PK vendors and the clients.
     /// </summary>
     public partial class clsDataAccess
     {
         private const string VersionSelect = "SELECT Versions.VersionID, Versions.ConfiguratorID, Versions.PKVersion, Versions.IncrementalPKType, Versions.WorkingPath, Configurators.ConfiguratorType, " +
-            "Configurators.ConfiguratorName, Configurators.AssemblyName, Configurators.ClassName FROM Versions INNER JOIN Configurators ON Configurators.ConfiguratorID = Versions.ConfiguratorID";
+            "Configurators.ConfiguratorName, Configurators.AssemblyName, Configurators.ClassName, Versions.* FROM Versions INNER JOIN Configurators ON Configurators.ConfiguratorID = Versions.ConfiguratorID";
+
+        /// <summary>A column the autoloader writes only where the store's Versions table has it (AutoloaderLib): 0 when it has not.</summary>
+        private static int OptionalVersionColumn(DbDataReader reader, string name)
+        {
+            for (int i = 9; i < reader.FieldCount; i++)
+                if (string.Equals(reader.GetName(i), name, StringComparison.OrdinalIgnoreCase))
+                    return reader.IsDBNull(i) ? 0 : Convert.ToInt32(reader[i]);
+            return 0;
+        }
 
         private List<ConfiguratorStruct> ReadVersions(string where, params object[] nameValues)
         {
@@ -37,7 +46,9 @@ namespace ZALDETIA.LocalDataAccess
                             ConfiguratorType = Convert.ToInt32(reader[5]),
                             ConfiguratorName = reader[6].ToString(),
                             AssemblyName = reader[7].ToString(),
-                            ClassName = reader[8].ToString()
+                            ClassName = reader[8].ToString(),
+                            LocalDataAccessType = OptionalVersionColumn(reader, "LocalDataAccessType"),
+                            CompiledPKDLLType = OptionalVersionColumn(reader, "CompiledPKDLLType")
                         });
                 }
             }

@@ -1,6 +1,9 @@
 using System;
+using System.CodeDom.Compiler;
 using System.Data.Common;
 using System.IO;
+using System.Linq;
+using Microsoft.CSharp;
 using TormeVex;
 using TormeVex.Brands;
 using WeltaRia;
@@ -63,9 +66,9 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 using (DbCommand command = connection.CreateCommand())
                 {
                     command.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
-                        "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
+                        "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT, LocalDataAccessType INT);" +
                         "INSERT INTO Configurators VALUES ('" + configuratorID + "', 1, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
-                        "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 100, 2, 'PK100'), ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 2, 'PK101');" +
+                        "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 100, 2, 'PK100', 1), ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 2, 'PK101', " + (int)LocalDataAccessTypes.OLEDB + ");" +
                         "CREATE TABLE BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT);" +
                         "CREATE TABLE TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased TEXT);" +
                         "CREATE TABLE UsersToBrands (UserID TEXT, BrandID INT);" +
@@ -79,7 +82,6 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 string pkFolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101", "PK101");
                 Directory.CreateDirectory(pkFolder);
                 System.Data.SQLite.SQLiteConnection.CreateFile(Path.Combine(pkFolder, "ParadigmPlus.db3"));
-                newest.LocalDataAccessType = (int)LocalDataAccessTypes.OLEDB;
                 CallConfigurator callConfigurator = new CallConfigurator(newest, null, localData, null, Guid.Empty, null, null);
                 // Past the brand versions, the configurator finds the version's brand database in its folder and,
                 // with no brand 5 in it, takes its own error path.
@@ -91,6 +93,92 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 System.Data.SQLite.SQLiteConnection.ClearAllPools();
                 Directory.Delete(folder, true);
                 Directory.Delete(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101"), true);
+            }
+        }
+
+        [Fact]
+        public void ANewLineIsMadeFromAWindowSetOfTheVersionsBrandDatabase()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            try
+            {
+                clsDataAccess localData = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
+                Guid configuratorID = Guid.NewGuid();
+                Execute(localData.GetDBConnection(),
+                    "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT)",
+                    "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT, LocalDataAccessType INT, CompiledPKDLLType INT)",
+                    "INSERT INTO Configurators VALUES ('" + configuratorID + "', 0, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator')",
+                    "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 4, 'PK101', " + (int)LocalDataAccessTypes.OLEDB + ", " + (int)CompiledPKDLLTypes.VBNET + ")",
+                    "CREATE TABLE BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT)",
+                    "CREATE TABLE TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased TEXT)",
+                    "CREATE TABLE UsersToBrands (UserID TEXT, BrandID INT)",
+                    "INSERT INTO BrandVersions VALUES (0, 101, 0, 101)");
+                ConfiguratorStruct newest = localData.GetNewestVersion(configuratorID);
+
+                // The version's brand database (the main brand's) with one window set of one window.
+                string pkFolder = Path.Combine(pkRoot, "PK101");
+                Directory.CreateDirectory(pkFolder);
+                Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkFolder, "ParadigmPlus.db3")),
+                    "CREATE TABLE DBSchema (SchemaVersion int)",
+                    "INSERT INTO DBSchema VALUES (4)",
+                    "CREATE TABLE windowsets (windowsetid int, Moniker text, DISPNAME text, NAME text, TreeID int, Facing int, Stackable int, KeepGrowVisible int, CenterStack int, MullsDefineStandard int)",
+                    "INSERT INTO windowsets VALUES (7, 'WS7', 'Double Hung', 'DH', 3, 0, 1, 0, 1, 1)",
+                    "CREATE TABLE Dimensions (DimensionID text, BackendName text, DisplayName text, DimensionOrder int, DimensionValue real, MeasurementType int, QuestionType int, Visible int, locked int, uomConvert int, CommonLogicValue int, IncludeInAttributeDisplay int, ConsistencyCheck int, ConsistencyCheckLockedForExternal int, RequireAllUnitsInWindowSetSelected int, UnansweredStopType int, ShowAlternateUOM int, AnswerID text)",
+                    "CREATE TABLE WindowSetsToDimensions (WindowSetID int, DimensionID text)",
+                    "CREATE TABLE DimensionAnswers (AnswerID text, DisplayName text, FloatValue real, AnswerOrder int, Visible int, BackendName text, HelpImage text, HelpDescription text, InfoLinkURL text, InfoLinkIconURL text, InfoLinkToolTipMessage text)",
+                    "CREATE TABLE DimensionsToDimensionAnswers (DimensionID text, AnswerID text, WindowSetID int)",
+                    "CREATE TABLE DimensionAnswersHoverData (AnswerID text, Text text)",
+                    "CREATE TABLE LayoutQuestions (QuestionID text, Visible int, DisplayName text, QuestionType int, uomConversion int, CallQuestionChangeLogic int, QuestionOrder int, LayoutQuestionType int, BackendName text)",
+                    "CREATE TABLE WindowSetsToLayoutQuestions (WindowSetID int, QuestionID text, DefaultAnswer text)",
+                    "CREATE TABLE LayoutAnswers (AnswerID text, Visible int, DisplayName text, StringValue text, FloatValue real, BackendName text, HelpImage text, HelpDescription text, AnswerOrder int)",
+                    "CREATE TABLE LayoutQuestionsToAnswers (WindowSetID int, QuestionID text, AnswerID text)",
+                    "CREATE TABLE LayoutAnswersHoverData (AnswerID text, Text text)",
+                    "CREATE TABLE WindowSetSystemSettings (ID text, WindowSetID int, Name text, SysValue real)");
+
+                // The brand's PK scripts, compiled over the model's generic classes.
+                CompilePK(Path.Combine(pkFolder, "ws", "WS7.dll"), "namespace WeltaRia.LoadedWindowSets { public class WSID7 : WeltaRia.Windowset { public WSID7() { SeriesName = \"Classic\"; } } }");
+                CompilePK(Path.Combine(pkFolder, "w", "W12.dll"), "namespace WeltaRia.LoadedWindows { public class WID12 : WeltaRia.Window { } }");
+                CompilePK(Path.Combine(pkFolder, "library", "Library.dll"), "namespace WeltaRia.Library { public class Library : WeltaRia.VSALibrary { } }");
+                CompilePK(Path.Combine(pkFolder, "windowgroup", "WindowGroup.dll"), "namespace WeltaRia.VSAWindowGroup { public class WindowGroup : WeltaRia.WindowGroup { } }");
+                CompilePK(Path.Combine(pkFolder, "common", "Common.dll"), "namespace WeltaRia.Common { public class Common : WeltaRia.AVSACommon { } }");
+
+                CallConfigurator callConfigurator = new CallConfigurator(newest, null, localData, null, Guid.Empty, null, null);
+                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
+                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
+                TormeVex.Quotation.clsLineItemMaster line = parameters.LineItemMaster;
+                Assert.Equal(101, line.PKVersionNumber);
+                Assert.Contains("<wsid Value=\"7\"", line.UnitConfiguration);
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
+            }
+        }
+
+        private static void CompilePK(string path, string source)
+        {
+            Directory.CreateDirectory(Path.GetDirectoryName(path));
+            string[] references = AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic && a.Location.Length > 0).Select(a => a.Location)
+                .Union(new[] { typeof(Windowset).Assembly.Location }).ToArray();
+            CompilerResults results = new CSharpCodeProvider().CompileAssemblyFromSource(new CompilerParameters(references, path), source);
+            Assert.False(results.Errors.HasErrors, string.Join("\n", results.Errors.Cast<CompilerError>()));
+        }
+
+        private static void Execute(DbConnection connection, params string[] statements)
+        {
+            using (connection)
+            {
+                if (connection.State != System.Data.ConnectionState.Open) connection.Open();
+                foreach (string sql in statements)
+                    using (DbCommand command = connection.CreateCommand())
+                    {
+                        command.CommandText = sql;
+                        command.ExecuteNonQuery();
+                    }
             }
         }
     }

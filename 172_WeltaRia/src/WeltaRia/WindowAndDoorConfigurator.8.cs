@@ -554,7 +554,7 @@ namespace WeltaRia
                         }
                         else if (dbType == CommonLibrary.Brands.BrandDatabaseType.SqliteDB)
                         {
-                            rdbcSQL = Path.Combine(dir, "paradigmplus.db3");
+                            rdbcSQL = Path.Combine(dir, "ParadigmPlus.db3");
 
                             dataProvider = CommonLibrary.DataProviderType.Sqlite;
                         }

@@ -198,7 +198,7 @@ namespace WeltaRia
 		private CompiledPKDLLTypes m_eCompiledPKDLLTypes;
 		private ConfiguratorTypes m_eConfiguratorType;
 		private TelvoTia moClassFactory;
-		private PKDataMethods ePKDataMethod;
+		private PKDataMethods ePKDataMethod = PKDataMethods.Unknown;
 		private bool m_bIsDealerQuoteLine;
 		protected Log.LogUtility m_oCallerVerboseDebugLog;
 		protected clsPreferencesList m_lPreferences;

@@ -40,7 +40,7 @@ namespace WeltaRia.BusinessLogic
             return windowGroup;
         }
 
-        /// <summary>A new line in place of the shell line (its ID, number and room), with the mulled groups worked out again when asked.</summary>
+        /// <summary>A new line in place of the shell line (its ID, number and room; with no shell, as 172's GenerateLineItemMaster passes, a new line numbered as the group), with the mulled groups worked out again when asked.</summary>
         public clsLineItemMaster ConvertWGToLIMForNewLine(clsLineItemMaster shellLIM, AWindowGroup windowGroup, ConfigurationStatus status,
             clsApplicationConfiguration applicationConfiguration, bool isDealerQuoteLine, bool keepOverrideDealerPricing, bool keepOverrideCustomerPricing,
             ConfiguratorVersionInfo versionInfo, Action<clsLineItemMaster> showSpecialOrderForm, string specialDescription, int nextMinorLineNumber,
@@ -50,7 +50,7 @@ namespace WeltaRia.BusinessLogic
             {
                 windowGroup.CalcMullWindowGroups(false);
             }
-            clsLineItemMaster line = ConvertWGToLIM(shellLIM, windowGroup, status, versionInfo, specialDescription, nextMinorLineNumber,
+            clsLineItemMaster line = ConvertWGToLIM(shellLIM ?? new clsLineItemMaster(windowGroup.BaseNumber), windowGroup, status, versionInfo, specialDescription, nextMinorLineNumber,
                 configurationMethod, keepOverrideDealerPricing, keepOverrideCustomerPricing);
             line.IsDealerQuoteLine = isDealerQuoteLine;
             ShowSpecialOrderForm(line, showSpecialOrderForm);
