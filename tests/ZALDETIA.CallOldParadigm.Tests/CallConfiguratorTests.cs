@@ -119,6 +119,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
 
                 // The version's brand database (the main brand's) with one window set of one window.
                 string pkFolder = Path.Combine(pkRoot, "PK101");
+                Guid colors = Guid.NewGuid(), color = Guid.NewGuid();
                 Directory.CreateDirectory(pkFolder);
                 Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkFolder, "ParadigmPlus.db3")),
                     "CREATE TABLE DBSchema (SchemaVersion int)",
@@ -135,13 +136,38 @@ namespace ZALDETIA.CallOldParadigm.Tests
                     "CREATE TABLE LayoutAnswers (AnswerID text, Visible int, DisplayName text, StringValue text, FloatValue real, BackendName text, HelpImage text, HelpDescription text, AnswerOrder int)",
                     "CREATE TABLE LayoutQuestionsToAnswers (WindowSetID int, QuestionID text, AnswerID text)",
                     "CREATE TABLE LayoutAnswersHoverData (AnswerID text, Text text)",
-                    "CREATE TABLE WindowSetSystemSettings (ID text, WindowSetID int, Name text, SysValue real)");
+                    "CREATE TABLE WindowSetSystemSettings (ID text, WindowSetID int, Name text, SysValue real)",
+                    "CREATE TABLE WindowSystemSettings (ID text, WindowID int, Name text, SysValue real)",
+                    "CREATE TABLE WindowDimensions (DimensionID text, DimensionOrder int)",
+                    "CREATE TABLE WindowsToDimensions (WindowID int, DimensionID text, DefinesStandard int)",
+                    "CREATE TABLE WindowDimensionAnswers (AnswerID text, DisplayName text, FloatValue real, AnswerOrder int, Visible int, BackendName text, HelpImage text, HelpDescription text, InfoLinkURL text, InfoLinkIconURL text, InfoLinkToolTipMessage text)",
+                    "CREATE TABLE WindowDimensionsToDimensionAnswers (DimensionID text, AnswerID text, WindowID int)",
+                    "CREATE TABLE WindowDimensionAnswersHoverData (AnswerID text, Text text)",
+                    "CREATE TABLE GrilleApp (GAI int, DisplayName text, BarThickness real, ExteriorOffset real, InteriorOffset real, InternalOffset real, LightSpeedOffsetHead real, LightSpeedOffsetSide real, MinDistance real, TDL int, Moniker text, GrilleAppOrder int, helpimage text, HelpDescription text)",
+                    "CREATE TABLE GrilleAppToWindow (GAI int, WindowID int)",
+                    "CREATE TABLE GrilleAppTypeAnswerHoverData (AnswerID int, Text text)",
+                    "CREATE TABLE GrillePattern (GPI int, DisplayName text, Moniker text, GrillePatternOrder int, HelpImage text, HelpDescription text, IsStandardPattern int, ParentGrillePatternID int, BackendName text)",
+                    "CREATE TABLE GrillePatternToWindow (GPI int, WindowID int)",
+                    "CREATE TABLE windows (windowid int, Moniker text, WrapID int)",
+                    "INSERT INTO windows VALUES (12, 'W12', 1)",
+                    "CREATE TABLE QuestionGroups (GroupID text, GroupName text, BackendName text, GroupOrder int)",
+                    "INSERT INTO QuestionGroups VALUES ('" + colors + "', 'Colors', 'COLORS', 1)",
+                    "CREATE TABLE Questions (QuestionID text, GroupID text, CausesRedraw int, QuestionType int, uomConversion int, Visible int, BackendName text, CommonLogicValue int, DeleteGlass int, QuestionOrder int, DisplayName text)",
+                    "INSERT INTO Questions VALUES ('" + color + "', '" + colors + "', 0, 0, 0, 1, 'COLOR', 0, 0, 1, 'Color')",
+                    "CREATE TABLE WindowsToQuestions (WindowID int, QuestionID text, DefinesStandard int, DefaultAnswer text)",
+                    "INSERT INTO WindowsToQuestions VALUES (12, '" + color + "', 0, 'WHITE')",
+                    "CREATE TABLE Answers (AnswerID text, Visible int, DisplayName text, StringValue text, FloatValue real, AnswerOrder int, BackendName text, HelpImage text, HelpDescription text)",
+                    "INSERT INTO Answers VALUES ('" + Guid.NewGuid() + "', 1, 'White', 'WHITE', 0, 1, 'WHITE', '', ''), ('" + Guid.NewGuid() + "', 1, 'Black', 'BLACK', 40, 2, 'BLACK', '', '')",
+                    "CREATE TABLE WindowQuestionsToAnswers (WindowID int, QuestionID text, AnswerID text, leadtime int)",
+                    "INSERT INTO WindowQuestionsToAnswers SELECT 12, '" + color + "', AnswerID, 0 FROM Answers");
 
-                // The brand's PK scripts, compiled over the model's generic classes.
-                CompilePK(Path.Combine(pkFolder, "ws", "WS7.dll"), "namespace WeltaRia.LoadedWindowSets { public class WSID7 : WeltaRia.Windowset { public WSID7() { SeriesName = \"Classic\"; } } }");
+                // The brand's PK scripts, compiled over the model's generic classes; its window group class is 074's, from the build.
+                CompilePK(Path.Combine(pkFolder, "ws", "WS7.dll"), "namespace WeltaRia.LoadedWindowSets { public class WSID7 : WeltaRia.Windowset { public WSID7() { SeriesName = \"Classic\"; } " +
+                    "public override void ApplyLayoutChangesWrap() { if (Windows.Count == 0) Windows.Add((WeltaRia.AWindow)((WeltaRia.Data.LocalDataAccess)DataAccess).GetWindow(12)); } } }");
                 CompilePK(Path.Combine(pkFolder, "w", "W12.dll"), "namespace WeltaRia.LoadedWindows { public class WID12 : WeltaRia.Window { } }");
                 CompilePK(Path.Combine(pkFolder, "library", "Library.dll"), "namespace WeltaRia.Library { public class Library : WeltaRia.VSALibrary { } }");
-                CompilePK(Path.Combine(pkFolder, "windowgroup", "WindowGroup.dll"), "namespace WeltaRia.VSAWindowGroup { public class WindowGroup : WeltaRia.WindowGroup { } }");
+                Directory.CreateDirectory(Path.Combine(pkFolder, "windowgroup"));
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WindowGroup.dll"), Path.Combine(pkFolder, "windowgroup", "WindowGroup.dll"));
                 CompilePK(Path.Combine(pkFolder, "common", "Common.dll"), "namespace WeltaRia.Common { public class Common : WeltaRia.AVSACommon { } }");
 
                 CallConfigurator callConfigurator = new CallConfigurator(newest, null, localData, null, Guid.Empty, null, null);
@@ -149,7 +175,14 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
                 TormeVex.Quotation.clsLineItemMaster line = parameters.LineItemMaster;
                 Assert.Equal(101, line.PKVersionNumber);
+                // The window the brand's window set lays out, with its question answered by the default answer.
                 Assert.Contains("<wsid Value=\"7\"", line.UnitConfiguration);
+                Assert.Contains("<wid Value=\"12\" />", line.UnitConfiguration);
+                Assert.Contains("<answername Value=\"White\" />", line.UnitConfiguration);
+
+                // A window set the brand lacks makes no line.
+                parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 8 };
+                Assert.False(callConfigurator.NewLineItemMasterFromWindowSetID(parameters));
             }
             finally
             {
@@ -163,7 +196,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
         {
             Directory.CreateDirectory(Path.GetDirectoryName(path));
             string[] references = AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic && a.Location.Length > 0).Select(a => a.Location)
-                .Union(new[] { typeof(Windowset).Assembly.Location }).ToArray();
+                .Union(new[] { typeof(Windowset).Assembly.Location, typeof(WeltaRia.Data.LocalDataAccess).Assembly.Location }).ToArray();
             CompilerResults results = new CSharpCodeProvider().CompileAssemblyFromSource(new CompilerParameters(references, path), source);
             Assert.False(results.Errors.HasErrors, string.Join("\n", results.Errors.Cast<CompilerError>()));
         }

@@ -191,7 +191,7 @@ namespace WeltaRia
         {
             // PKError.config is looked for in the folder of this assembly.
             string sPath = typeof(WindowAndDoorConfigurator).Assembly.Location;
-            sPath = sPath.Substring(0, sPath.LastIndexOf("\\")) + "\\PKError.config";
+            sPath = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(sPath), "PKError.config");
 
             // Any failure, including a missing root or child node, is swallowed.
             try
