@@ -184,7 +184,7 @@ namespace WeltaRiaEditor
                     }
                     catch (Exception ex)
                     {
-                        Errorhandler.ErrorHandler errorHandler = new Errorhandler.ErrorHandler(this.Icon, ex);
+                        ZALDETIA.Errorhandler.ErrorHandler errorHandler = new ZALDETIA.Errorhandler.ErrorHandler(this.Icon, ex);
                         errorHandler.ShowDialog();
                         // On failure the controls stay enabled, so the user can correct the values
                         // and save again.
@@ -396,7 +396,7 @@ namespace WeltaRiaEditor
             // we use the common enum extensions to use the attributes for the display names.
             var enums = TemplatesLogicCore.CoreRoutines.EnumerateHiddenWebConfiguratorContexts().ToList();
             List<EnumComboBox<WebConfiguratorContext>> configuratorContextWrappers = 
-                EnumComboBox<WebConfiguratorContext>.CreateDataSourceFor(enums, addSelectOption: false, addDisplayNames: false, CommonLibraryResources.Strings.ResourceManager);
+                EnumComboBox<WebConfiguratorContext>.CreateDataSourceFor(enums, false, false, CommonLibraryResources.Strings.ResourceManager);
             // Index 0 is the "any" entry with value -1. BuildRecordFromControls treats index 0 as
             // no restriction and leaves the context null, so -1 is never saved.
             configuratorContextWrappers.Insert(0, new EnumComboBox<WebConfiguratorContext>(Strings.ProductFilterAnyConfiguratorContext, (WebConfiguratorContext)(-1)));

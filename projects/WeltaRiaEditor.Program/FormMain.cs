@@ -451,7 +451,15 @@ namespace WeltaRiaEditor
         private void mnuPreferencesXml_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuPricingProfilesManagement_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuRunConformanceRules_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuSettingsAlternateDescriptions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuSettingsAlternateDescriptions_Click(object sender, EventArgs e)
+        {
+            ShowScreen(() =>
+            {
+                frmAlternateDescriptions screen = new frmAlternateDescriptions();
+                screen.Initialize(AppObject);
+                return screen;
+            });
+        }
         private void mnuSettingsManufacturerBrands_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuSettingsNomenclature_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuSettingsRoom_Click(object sender, EventArgs e) { ShowScreen(() => new FormRoomEditor(AppObject)); }
@@ -486,7 +494,7 @@ namespace WeltaRiaEditor
         private void mnuViewConformanceRuleResults_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void parametricDrawingsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void partClientGroupingsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void productFilteringToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void productFilteringToolStripMenuItem_Click(object sender, EventArgs e) { ShowScreen(() => new FormAddEditProductFilters(AppObject, false)); }
         private void productListQAMappingToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void productListQuestionsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void productListsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }

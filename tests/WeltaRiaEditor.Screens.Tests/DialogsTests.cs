@@ -103,5 +103,38 @@ namespace WeltaRiaEditor.Screens.Tests
             // The window set's lists are read again once the dialog closes.
             Assert.Equal(2, dataAccess.Calls.Count(c => c.MethodName == "GetAllMullOptions"));
         }
+
+        [Fact]
+        public void ProductFiltersRefuseATakenNameAndSaveANewFilterThroughTheDataAccess()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetProductFilters"] = new List<ProductFilter> { new ProductFilter { ID = 4, Name = "Bay" } };
+            dataAccess.Answers["GetAllSecuritySettings"] = new List<string> { "Dealer" };
+            var editor = EditorMemory.Editor(dataAccess);
+            typeof(EditorAppObject).GetProperty("ChangeControl").SetValue(editor, new WeltaRiaEditor.TemplatesLogicCore.PKChangeControl(0, Guid.Empty, "editor", editor.DataAccess));
+            var refused = new List<string>();
+            var boxes = WhenOpen<Form>(box =>
+            {
+                if (box.GetType().Namespace != "System.Windows.Forms") return;
+                refused.Add(box.Text);
+                box.Close();
+            });
+            using (var filters = new FormAddEditProductFilters(editor, false))
+            {
+                filters.Show();
+                ((ToolStrip)FieldOf(filters, "tsRecords")).Items["btnAdd"].PerformClick();
+                FieldOf(filters, "textBoxName").Text = "Bay";
+                ((ToolStrip)FieldOf(filters, "tsRecords")).Items["btnSave"].PerformClick();
+                Assert.Single(refused);
+                Assert.DoesNotContain(dataAccess.Calls, c => c.MethodName == "SaveProductFilter");
+                FieldOf(filters, "textBoxName").Text = "Garden";
+                ((ComboBox)FieldOf(filters, "comboBoxFilterDirection")).SelectedIndex = 1;
+                ((ComboBox)FieldOf(filters, "comboBoxSecuritySetting")).SelectedIndex = 1;
+                ((ToolStrip)FieldOf(filters, "tsRecords")).Items["btnSave"].PerformClick();
+            }
+            boxes.Stop();
+            var saved = (ProductFilter)dataAccess.Calls.Single(c => c.MethodName == "SaveProductFilter").Args[0];
+            Assert.Equal(new object[] { null, "Garden", true, "Dealer", null, null }, new object[] { saved.ID, saved.Name, saved.FilterDirection, saved.SecuritySettingName, saved.PKClientGroupingID, saved.ConfiguratorContext });
+        }
     }
 }

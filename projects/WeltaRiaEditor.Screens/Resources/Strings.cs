@@ -25,6 +25,7 @@ namespace WeltaRiaEditor
         internal static string CannotSaveInvalidData { get { return Get("CannotSaveInvalidData"); } }
         internal static string ClientGroups { get { return Get("ClientGroups"); } }
         internal static string Clients { get { return Get("Clients"); } }
+        internal static string CopyOf0 { get { return Get("CopyOf0"); } }
         internal static string DisplayNameRequired { get { return Get("DisplayNameRequired"); } }
         internal static string DoYouWantToSave { get { return Get("DoYouWantToSave"); } }
         internal static string DoYouWantToSaveYourChanges { get { return Get("DoYouWantToSaveYourChanges"); } }
@@ -43,6 +44,11 @@ namespace WeltaRiaEditor
         internal static string ErrorSavingProductGroup { get { return Get("ErrorSavingProductGroup"); } }
         internal static string FloatValueMustBeNumerical { get { return Get("FloatValueMustBeNumerical"); } }
         internal static string OneOfTheDropDownControlsHasAnInvalidSelection { get { return Get("OneOfTheDropDownControlsHasAnInvalidSelection"); } }
+        internal static string ProductFilterAnyClient { get { return Get("ProductFilterAnyClient"); } }
+        internal static string ProductFilterAnyConfiguratorContext { get { return Get("ProductFilterAnyConfiguratorContext"); } }
+        internal static string ProductFilterAnyUser { get { return Get("ProductFilterAnyUser"); } }
+        internal static string ProductFilterDirectionExclusive { get { return Get("ProductFilterDirectionExclusive"); } }
+        internal static string ProductFilterDirectionInclusive { get { return Get("ProductFilterDirectionInclusive"); } }
         internal static string SaveSucceeded { get { return Get("SaveSucceeded"); } }
         internal static string StringValueIsTooLong { get { return Get("StringValueIsTooLong"); } }
         internal static string SuccessfullySaved { get { return Get("SuccessfullySaved"); } }
