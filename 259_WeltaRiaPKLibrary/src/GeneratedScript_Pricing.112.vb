@@ -15,7 +15,7 @@ Inherits NonCS_Pricing
     ''' the matching info arrays or of m_lMullPriceMods and m_lUnitPriceMods, which are read by the
     ''' same index.
     ''' </summary>
-    <JitInPKCaching()> Private Sub GeneratePriceMods_PB8_S9(ByVal iWindowCount As Integer, ByVal iMullCount As Integer, ByVal iWindowsetCount As Integer, ByVal oWrap As AVSAWrapping, ByVal wrapProps As WrapInfo_PB8, ByVal lWsInfos() As WindowSetInfo_PB8, ByVal lMullInfos() As MullInfo_PB8, ByVal lWinInfos() As WindowInfo_PB8, ByVal lGaInfos() As GrilleAppInfo_PB8, ByVal lGlassInfos As GlassInfo_PB8()()(), ByVal lSlabInfos As SlabInfo_PB8()()(), ByVal lWoodPanelInfos As WoodPanelInfo_PB8()()())
+    <JitInPKCaching()> Private Sub GeneratePriceMods_PB8_S9(ByVal iWindowCount As Integer, ByVal iMullCount As Integer, ByVal iWindowsetCount As Integer, ByVal oWrap As AVSAWrapping, ByVal wrapProps As WrapInfo_PB8, ByVal lWsInfos() As WindowSetInfo_PB8, ByVal lMullInfos() As MullInfo_PB8, ByVal lWinInfos() As WindowInfo_PB8, ByVal lGaInfos() As GrilleAppInfo_PB8, ByVal lGlassInfos As GlassInfo_PB8()(), ByVal lSlabInfos As SlabInfo_PB8()(), ByVal lWoodPanelInfos As WoodPanelInfo_PB8()())
 
         Dim dTemp As Single, dModCharge As Single
         Dim oGaInfo As GrilleAppInfo_PB8

@@ -11,7 +11,7 @@ Partial Public Class GeneratedScript_Pricing
 	''' flags that earlier blocks fill.
 	''' </summary>
 	<JitInPKCaching()> _
-	Private Sub GeneratePriceMods_PB8_S51(ByVal iWindowCount As Integer, ByVal iMullCount As Integer, ByVal iWindowsetCount As Integer, ByVal oWrap As AVSAWrapping, ByVal wrapProps As WrapInfo_PB8, ByVal lWsInfos() As WindowSetInfo_PB8, ByVal lMullInfos() As MullInfo_PB8, ByVal lWinInfos() As WindowInfo_PB8, ByVal lGaInfos() As GrilleAppInfo_PB8, ByVal lGlassInfos() As GlassInfo_PB8, ByVal lSlabInfos() As SlabInfo_PB8, ByVal lWoodPanelInfos() As WoodPanelInfo_PB8)
+	Private Sub GeneratePriceMods_PB8_S51(ByVal iWindowCount As Integer, ByVal iMullCount As Integer, ByVal iWindowsetCount As Integer, ByVal oWrap As AVSAWrapping, ByVal wrapProps As WrapInfo_PB8, ByVal lWsInfos() As WindowSetInfo_PB8, ByVal lMullInfos() As MullInfo_PB8, ByVal lWinInfos() As WindowInfo_PB8, ByVal lGaInfos() As GrilleAppInfo_PB8, ByVal lGlassInfos()() As GlassInfo_PB8, ByVal lSlabInfos()() As SlabInfo_PB8, ByVal lWoodPanelInfos()() As WoodPanelInfo_PB8)
 		Dim fPriceVal, fDefaultPriceVal As Single
 		Dim specInfo As GrilleAppInfo_PB8
 		Dim PL54Lookup, PL54Answer, PL54Type As String

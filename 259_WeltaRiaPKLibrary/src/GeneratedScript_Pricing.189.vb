@@ -293,7 +293,7 @@ Partial Public Class GeneratedScript_Pricing
                 weAttribute = "CS Pushout Add - Stat - Complete Unit 2017"
                 ' The lookup is keyed by the attribute name and the model answer as series, and it
                 ' passes m_iPriceBookID, so the price depends on the active price book.
-                dValue = WeltaRia.VSAPKLibrary.DataAccess.LookupPricingAttr(weAttribute, "0", weSeries, weCategory, m_iPriceBookID)
+                dValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingAttr(weAttribute, "0", weSeries, weCategory, m_iPriceBookID)
                 dBase = dValue
                 weUnitPM.SetPriceModValue("Push-Out (Stat)", dValue) ' set the new $ value for the pricing item
                 AddPricingHistory("Push-Out (Stat)", dValue, iWindowIdx, -1, SubUnitTypes.cNone, -1, "=", 87478, dBase, False) ' add a price history record
@@ -347,7 +347,7 @@ Partial Public Class GeneratedScript_Pricing
                 weSeries = weWindowInfo.QV110_HardwareAccessories_WindowHardwareAnswer
                 weCategory = ""
                 weAttribute = "CS Pushout Add - Venting - Sash Only 2017"
-                dValue = WeltaRia.VSAPKLibrary.DataAccess.LookupPricingAttr(weAttribute, "0", weSeries, weCategory, m_iPriceBookID)
+                dValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingAttr(weAttribute, "0", weSeries, weCategory, m_iPriceBookID)
                 dBase = dValue
                 weUnitPM.SetPriceModValue("Push-Out (Stat)", dValue) ' set the new $ value for the pricing item
                 AddPricingHistory("Push-Out (Stat)", dValue, iWindowIdx, -1, SubUnitTypes.cNone, -1, "=", 87479, dBase, False) ' add a price history record
@@ -400,7 +400,7 @@ Partial Public Class GeneratedScript_Pricing
                 weSeries = weWindowInfo.QV35_Unit_ModelAnswer
                 weCategory = ""
                 weAttribute = "CS Pushout Add - Stat - Frame Only 2017"
-                dValue = WeltaRia.VSAPKLibrary.DataAccess.LookupPricingAttr(weAttribute, "0", weSeries, weCategory, m_iPriceBookID)
+                dValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingAttr(weAttribute, "0", weSeries, weCategory, m_iPriceBookID)
                 dBase = dValue
                 weUnitPM.SetPriceModValue("Push-Out (Stat)", dValue) ' set the new $ value for the pricing item
                 AddPricingHistory("Push-Out (Stat)", dValue, iWindowIdx, -1, SubUnitTypes.cNone, -1, "=", 87480, dBase, False) ' add a price history record

@@ -11,7 +11,7 @@ Partial Public Class GeneratedScript_Pricing
     ''' Glass Deduct". Rules that record "+" add onto its "Base Price".
     ''' </summary>
     <JitInPKCaching()>
-    Private Sub GeneratePriceMods_PB8_S126(ByVal iWindowCount As Int32, ByVal iMullCount As Int32, ByVal iWindowsetCount As Int32, ByVal oWrap As AVSAWrapping, ByVal wrapProps As WrapInfo_PB8, ByVal lWsInfos() As WindowSetInfo_PB8, ByVal lMullInfos() As MullInfo_PB8, ByVal lWinInfos() As WindowInfo_PB8, ByVal lGaInfos() As GrilleAppInfo_PB8, ByVal lGlassInfos() As GlassInfo_PB8, ByVal lSlabInfos() as SlabInfo_PB8, ByVal lWoodPanelInfos() as WoodPanelInfo_PB8)
+    Private Sub GeneratePriceMods_PB8_S126(ByVal iWindowCount As Int32, ByVal iMullCount As Int32, ByVal iWindowsetCount As Int32, ByVal oWrap As AVSAWrapping, ByVal wrapProps As WrapInfo_PB8, ByVal lWsInfos() As WindowSetInfo_PB8, ByVal lMullInfos() As MullInfo_PB8, ByVal lWinInfos() As WindowInfo_PB8, ByVal lGaInfos() As GrilleAppInfo_PB8, ByVal lGlassInfos()() As GlassInfo_PB8, ByVal lSlabInfos()() as SlabInfo_PB8, ByVal lWoodPanelInfos()() as WoodPanelInfo_PB8)
 
         Dim dPriceModValue As Single
         Dim dUnmodifiedValue As Single

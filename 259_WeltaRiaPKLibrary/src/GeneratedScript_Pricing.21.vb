@@ -52,9 +52,9 @@ Partial Public Class GeneratedScript_Pricing
             ' performance answer "Impact Missile D - Zone 4" exactly as written, and a visible
             ' performance question. The answer test is a plain string comparison, so a reworded
             ' answer in the options list stops this rule from matching without any error.
-            bCondition = Not (win.iShape() <> 18 OrElse win.iSeriesID() <> 37 OrElse _
-                              win.QV26_Performance_PerformanceAnswer() <> "Impact Missile D - Zone 4" OrElse _
-                              Not IsVisible(win.Q26_Performance_Performance()))
+            bCondition = Not (win.iShape <> 18 OrElse win.iSeriesID <> 37 OrElse _
+                              win.QV26_Performance_PerformanceAnswer <> "Impact Missile D - Zone 4" OrElse _
+                              Not IsVisible(win.Q26_Performance_Performance))
             If bCondition Then
                 ' Each custom condition is evaluated at most once per window. The result is cached
                 ' in its CF_ field and the CFNotSet_ flag is cleared, so later alternatives reuse
@@ -100,9 +100,9 @@ Partial Public Class GeneratedScript_Pricing
             ' false, the gate passes again here. IsLooseFrame is then computed for the first time,
             ' because alternative 1 stopped before reaching it.
             If Not bCondition Then
-                bCondition = Not (win.iShape() <> 18 OrElse win.iSeriesID() <> 37 OrElse _
-                                  win.QV26_Performance_PerformanceAnswer() <> "Impact Missile D - Zone 4" OrElse _
-                                  Not IsVisible(win.Q26_Performance_Performance()))
+                bCondition = Not (win.iShape <> 18 OrElse win.iSeriesID <> 37 OrElse _
+                                  win.QV26_Performance_PerformanceAnswer <> "Impact Missile D - Zone 4" OrElse _
+                                  Not IsVisible(win.Q26_Performance_Performance))
                 If bCondition Then
                     If win.CFNotSet_IsLooseFrame Then
                         win.CF_IsLooseFrame = CustomCondition("IsLooseFrame", New NonCS_Pricing.CustomPricingConditionParam(unitPriceMod, m_iPriceBookID))
@@ -138,9 +138,9 @@ Partial Public Class GeneratedScript_Pricing
             End If
 
             If Not bCondition Then
-                bCondition = Not (win.iShape() <> 18 OrElse win.iSeriesID() <> 37 OrElse _
-                                  win.QV26_Performance_PerformanceAnswer() <> "Impact Missile D - Zone 4" OrElse _
-                                  Not IsVisible(win.Q26_Performance_Performance()))
+                bCondition = Not (win.iShape <> 18 OrElse win.iSeriesID <> 37 OrElse _
+                                  win.QV26_Performance_PerformanceAnswer <> "Impact Missile D - Zone 4" OrElse _
+                                  Not IsVisible(win.Q26_Performance_Performance))
                 If bCondition Then
                     If win.CFNotSet_IsLooseFrame Then
                         win.CF_IsLooseFrame = CustomCondition("IsLooseFrame", New NonCS_Pricing.CustomPricingConditionParam(unitPriceMod, m_iPriceBookID))
@@ -175,9 +175,9 @@ Partial Public Class GeneratedScript_Pricing
             End If
 
             If Not bCondition Then
-                bCondition = Not (win.iShape() <> 18 OrElse win.iSeriesID() <> 37 OrElse _
-                                  win.QV26_Performance_PerformanceAnswer() <> "Impact Missile D - Zone 4" OrElse _
-                                  Not IsVisible(win.Q26_Performance_Performance()))
+                bCondition = Not (win.iShape <> 18 OrElse win.iSeriesID <> 37 OrElse _
+                                  win.QV26_Performance_PerformanceAnswer <> "Impact Missile D - Zone 4" OrElse _
+                                  Not IsVisible(win.Q26_Performance_Performance))
                 If bCondition Then
                     If win.CFNotSet_IsLooseFrame Then
                         win.CF_IsLooseFrame = CustomCondition("IsLooseFrame", New NonCS_Pricing.CustomPricingConditionParam(unitPriceMod, m_iPriceBookID))
@@ -210,9 +210,9 @@ Partial Public Class GeneratedScript_Pricing
             End If
 
             If Not bCondition Then
-                bCondition = Not (win.iShape() <> 18 OrElse win.iSeriesID() <> 37 OrElse _
-                                  win.QV26_Performance_PerformanceAnswer() <> "Impact Missile D - Zone 4" OrElse _
-                                  Not IsVisible(win.Q26_Performance_Performance()))
+                bCondition = Not (win.iShape <> 18 OrElse win.iSeriesID <> 37 OrElse _
+                                  win.QV26_Performance_PerformanceAnswer <> "Impact Missile D - Zone 4" OrElse _
+                                  Not IsVisible(win.Q26_Performance_Performance))
                 If bCondition Then
                     If win.CFNotSet_IsDoubleHungTransom Then
                         ' Alternative 5 tests IsDoubleHungTransom first, before the loose-frame
@@ -252,9 +252,9 @@ Partial Public Class GeneratedScript_Pricing
             ' alternative above must be mirrored in its counterpart here, or the two ratings will
             ' price differently.
             If Not bCondition Then
-                bCondition = Not (win.iShape() <> 18 OrElse win.iSeriesID() <> 37 OrElse _
-                                  win.QV26_Performance_PerformanceAnswer() <> "High Velocity Hurricane Zone" OrElse _
-                                  Not IsVisible(win.Q26_Performance_Performance()))
+                bCondition = Not (win.iShape <> 18 OrElse win.iSeriesID <> 37 OrElse _
+                                  win.QV26_Performance_PerformanceAnswer <> "High Velocity Hurricane Zone" OrElse _
+                                  Not IsVisible(win.Q26_Performance_Performance))
                 If bCondition Then
                     If win.CFNotSet_IsCasementAwningTransom Then
                         win.CF_IsCasementAwningTransom = CustomCondition("IsCasementAwningTransom", New NonCS_Pricing.CustomPricingConditionParam(unitPriceMod, m_iPriceBookID))
@@ -287,9 +287,9 @@ Partial Public Class GeneratedScript_Pricing
 
             ' Counterpart of alternative 2, with the swinging door transom test last.
             If Not bCondition Then
-                bCondition = Not (win.iShape() <> 18 OrElse win.iSeriesID() <> 37 OrElse _
-                                  win.QV26_Performance_PerformanceAnswer() <> "High Velocity Hurricane Zone" OrElse _
-                                  Not IsVisible(win.Q26_Performance_Performance()))
+                bCondition = Not (win.iShape <> 18 OrElse win.iSeriesID <> 37 OrElse _
+                                  win.QV26_Performance_PerformanceAnswer <> "High Velocity Hurricane Zone" OrElse _
+                                  Not IsVisible(win.Q26_Performance_Performance))
                 If bCondition Then
                     If win.CFNotSet_IsLooseFrame Then
                         win.CF_IsLooseFrame = CustomCondition("IsLooseFrame", New NonCS_Pricing.CustomPricingConditionParam(unitPriceMod, m_iPriceBookID))
@@ -322,9 +322,9 @@ Partial Public Class GeneratedScript_Pricing
 
             ' Counterpart of alternative 3, with the sliding door transom test.
             If Not bCondition Then
-                bCondition = Not (win.iShape() <> 18 OrElse win.iSeriesID() <> 37 OrElse _
-                                  win.QV26_Performance_PerformanceAnswer() <> "High Velocity Hurricane Zone" OrElse _
-                                  Not IsVisible(win.Q26_Performance_Performance()))
+                bCondition = Not (win.iShape <> 18 OrElse win.iSeriesID <> 37 OrElse _
+                                  win.QV26_Performance_PerformanceAnswer <> "High Velocity Hurricane Zone" OrElse _
+                                  Not IsVisible(win.Q26_Performance_Performance))
                 If bCondition Then
                     If win.CFNotSet_IsLooseFrame Then
                         win.CF_IsLooseFrame = CustomCondition("IsLooseFrame", New NonCS_Pricing.CustomPricingConditionParam(unitPriceMod, m_iPriceBookID))
@@ -357,9 +357,9 @@ Partial Public Class GeneratedScript_Pricing
 
             ' Counterpart of alternative 4, with the single hung transom test.
             If Not bCondition Then
-                bCondition = Not (win.iShape() <> 18 OrElse win.iSeriesID() <> 37 OrElse _
-                                  win.QV26_Performance_PerformanceAnswer() <> "High Velocity Hurricane Zone" OrElse _
-                                  Not IsVisible(win.Q26_Performance_Performance()))
+                bCondition = Not (win.iShape <> 18 OrElse win.iSeriesID <> 37 OrElse _
+                                  win.QV26_Performance_PerformanceAnswer <> "High Velocity Hurricane Zone" OrElse _
+                                  Not IsVisible(win.Q26_Performance_Performance))
                 If bCondition Then
                     If win.CFNotSet_IsLooseFrame Then
                         win.CF_IsLooseFrame = CustomCondition("IsLooseFrame", New NonCS_Pricing.CustomPricingConditionParam(unitPriceMod, m_iPriceBookID))
@@ -392,9 +392,9 @@ Partial Public Class GeneratedScript_Pricing
 
             ' Counterpart of alternative 5, where the double hung transom test comes first.
             If Not bCondition Then
-                bCondition = Not (win.iShape() <> 18 OrElse win.iSeriesID() <> 37 OrElse _
-                                  win.QV26_Performance_PerformanceAnswer() <> "High Velocity Hurricane Zone" OrElse _
-                                  Not IsVisible(win.Q26_Performance_Performance()))
+                bCondition = Not (win.iShape <> 18 OrElse win.iSeriesID <> 37 OrElse _
+                                  win.QV26_Performance_PerformanceAnswer <> "High Velocity Hurricane Zone" OrElse _
+                                  Not IsVisible(win.Q26_Performance_Performance))
                 If bCondition Then
                     If win.CFNotSet_IsDoubleHungTransom Then
                         win.CF_IsDoubleHungTransom = CustomCondition("IsDoubleHungTransom", New NonCS_Pricing.CustomPricingConditionParam(unitPriceMod, m_iPriceBookID))

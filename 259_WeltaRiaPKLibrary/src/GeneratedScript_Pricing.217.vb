@@ -40,9 +40,9 @@ ByVal lWsInfos() As WindowSetInfo_PB8,
 ByVal lMullInfos() As MullInfo_PB8,
 ByVal lWinInfos() As WindowInfo_PB8,
 ByVal lGaInfos() As GrilleAppInfo_PB8,
-ByVal lGlassInfos() As GlassInfo_PB8,
-ByVal lSlabInfos() As SlabInfo_PB8,
-ByVal lWoodPanelInfos() As WoodPanelInfo_PB8)
+ByVal lGlassInfos()() As GlassInfo_PB8,
+ByVal lSlabInfos()() As SlabInfo_PB8,
+ByVal lWoodPanelInfos()() As WoodPanelInfo_PB8)
 
        ' sDM holds the selected answer text and is used as the lookup key, so it must match the
        ' table entry exactly.

@@ -349,7 +349,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' would carry the previous unit's Dallas part name. The lookup reads field
                 ' "1738" keyed by the hardware color as category and the door hardware answer,
                 ' in the current price book.
-                newPriceModValue = WeltaRia.VSAPKLibrary.DataAccess.LookupPricingAttr(partName, "1738", queryStrCategory, queryStrAnswer, m_iPriceBookID)
+                newPriceModValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingAttr(partName, "1738", queryStrCategory, queryStrAnswer, m_iPriceBookID)
                 ' oldPriceModValue holds the looked-up amount, not the Hardware value before
                 ' the add. The history call receives the new total and this amount. Example:
                 ' Hardware is 40 and the lookup returns 25. Hardware and newPriceModValue
@@ -598,7 +598,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' This lookup names a specific part and uses field "0", unlike the add, which
                 ' uses an empty part name with field "1738". Both are keyed by the same
                 ' hardware color and door hardware answer.
-                newPriceModValue = WeltaRia.VSAPKLibrary.DataAccess.LookupPricingAttr(partName, "0", queryStrCategory, queryStrAnswer, m_iPriceBookID)
+                newPriceModValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingAttr(partName, "0", queryStrCategory, queryStrAnswer, m_iPriceBookID)
                 ' Nothing is added here, so oldPriceModValue and newPriceModValue are the same
                 ' looked-up price when the history entry is written.
                 oldPriceModValue = newPriceModValue

@@ -24,7 +24,7 @@ Partial Public Class GeneratedScript_Pricing
 	''' must hold at least iWindowCount entries, or the indexing below goes out of range. With
 	''' iWindowCount = 0 nothing is priced or recorded.
 	''' </summary>
-	<JitInPKCaching()> Private Sub GeneratePriceMods_PB7_S13(iWindowCount as Integer, iMullCount as Integer, iWindowsetCount as Integer, oWrap as AVSAWrapping,wrapProps as GeneratedScript_Pricing.WrapInfo_PB7, lWsInfos() as GeneratedScript_Pricing.WindowSetInfo_PB7, lMullInfos() as GeneratedScript_Pricing.MullInfo_PB7, lWinInfos() as GeneratedScript_Pricing.WindowInfo_PB7, lGaInfos() as GeneratedScript_Pricing.GrilleAppInfo_PB7, lGlassInfos() as GeneratedScript_Pricing.GlassInfo_PB7, lSlabInfos() as GeneratedScript_Pricing.SlabInfo_PB7, lWoodPanelInfos() as GeneratedScript_Pricing.WoodPanelInfo_PB7)
+	<JitInPKCaching()> Private Sub GeneratePriceMods_PB7_S13(iWindowCount as Integer, iMullCount as Integer, iWindowsetCount as Integer, oWrap as AVSAWrapping,wrapProps as GeneratedScript_Pricing.WrapInfo_PB7, lWsInfos() as GeneratedScript_Pricing.WindowSetInfo_PB7, lMullInfos() as GeneratedScript_Pricing.MullInfo_PB7, lWinInfos() as GeneratedScript_Pricing.WindowInfo_PB7, lGaInfos() as GeneratedScript_Pricing.GrilleAppInfo_PB7, lGlassInfos()() as GeneratedScript_Pricing.GlassInfo_PB7, lSlabInfos()() as GeneratedScript_Pricing.SlabInfo_PB7, lWoodPanelInfos()() as GeneratedScript_Pricing.WoodPanelInfo_PB7)
         Dim curValue As Single, baseValue As Single
         Dim oGA As GeneratedScript_Pricing.GrilleAppInfo_PB7
         Dim passCheck As Boolean, iPMC As NonCS_Pricing.PriceModContainer, oWin As GeneratedScript_Pricing.WindowInfo_PB7

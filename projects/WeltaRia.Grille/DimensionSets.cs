@@ -69,6 +69,7 @@ namespace WeltaRia.Data
         WindowPriceMod,
         WindquestTransomHalfCircleBasePrices_IPD,
         WinWidth,
-        WOW
+        WOW,
+        Main_With_Oversized
     }
 }

@@ -99,6 +99,15 @@ Public MustInherit Class NonCS_Pricing
             Return oMod.Value
         End Function
 
+        ''' <summary>The amounts of the modifier of that name on the sub-units of that kind, added up; 0 when there is none.</summary>
+        Public Function GetPriceModValue(ByVal Name As String, ByVal SubUnitType As SubUnitTypes) As Single
+            Dim fTotal As Single = 0
+            For Each oSubUnit As PriceModContainer In lSubUnits(SubUnitType)
+                fTotal += oSubUnit.GetPriceModValue(Name)
+            Next
+            Return fTotal
+        End Function
+
         ''' <summary>
         ''' Makes a container for each sub-unit of the unit whose kind is listed, under that kind in
         ''' lSubUnits; each listed kind gets its list, empty when the unit has none of it.
@@ -186,8 +195,8 @@ Public MustInherit Class NonCS_Pricing
     ''' <summary>What the rules set, in the order they ran.</summary>
     Public ReadOnly Property PricingHistory As New List(Of PricingHistoryEntry)
 
-    ''' <summary>Records that a rule set a modifier (see PricingHistoryEntry).</summary>
-    Protected Sub AddPricingHistory(ByVal ModName As String, ByVal Value As Single, Optional ByVal WindowIndex As Integer = -1, Optional ByVal SubUnitIndex As Integer = -1, Optional ByVal SubUnitType As SubUnitTypes = SubUnitTypes.NotSpecified, Optional ByVal MullIndex As Integer = -1, Optional ByVal Operation As String = "=", Optional ByVal RuleID As Integer = 0, Optional ByVal BaseValue As Single = 0, Optional ByVal blnNoFormat As Boolean = False)
+    ''' <summary>Records that a rule set a modifier (see PricingHistoryEntry); strPreCat, which one rule passes, is named by nothing and not read.</summary>
+    Protected Sub AddPricingHistory(ByVal ModName As String, ByVal Value As Single, Optional ByVal WindowIndex As Integer = -1, Optional ByVal SubUnitIndex As Integer = -1, Optional ByVal SubUnitType As SubUnitTypes = SubUnitTypes.NotSpecified, Optional ByVal MullIndex As Integer = -1, Optional ByVal Operation As String = "=", Optional ByVal RuleID As Integer = 0, Optional ByVal BaseValue As Single = 0, Optional ByVal blnNoFormat As Boolean = False, Optional ByVal strPreCat As String = "")
         PricingHistory.Add(New PricingHistoryEntry With {.ModName = ModName, .Value = Value, .WindowIndex = WindowIndex, .SubUnitIndex = SubUnitIndex, .SubUnitType = SubUnitType, .MullIndex = MullIndex, .Operation = Operation, .RuleID = RuleID, .BaseValue = BaseValue, .NoFormat = blnNoFormat})
     End Sub
 
@@ -211,16 +220,107 @@ Public MustInherit Class NonCS_Pricing
         Return DataAccess.LookupPricingDim(PriceTable, "0", fWidth, fHeight, eReturnCode, PriceBookID)
     End Function
 
+    ''' <summary>
+    ''' The area of the glass in the dimension set, or of the unit when no glass is given, in square
+    ''' inches (its width by its height, as DimensionalLookup reads them); the four values some rules pass
+    ''' after the dimension set are named by nothing and not read.
+    ''' </summary>
+    Protected Function CalculateArea(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, ByVal ParamArray Adjustments() As Single) As Single
+        If SourceGlass IsNot Nothing Then Return SourceGlass.Width * SourceGlass.Height
+        If SourceUnit IsNot Nothing Then Return SourceUnit.Width * SourceUnit.Height
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Prices the common object's units: the common is kept for the rules, then RunPricing runs.
+    ''' </summary>
+    Public Sub Pricing(ByVal SourceCommon As AVSACommon)
+        m_Common = SourceCommon
+        RunPricing()
+    End Sub
+
     Protected Overridable Function CustomCondition(ByVal FunctionName As String, ByVal Params As CustomPricingConditionParam) As Boolean
         Return False
     End Function
     Protected Overridable Function CustomValue(ByVal FunctionName As String, ByVal Params As CustomPricingValueParam) As Single
         Return 0
     End Function
+    ''' <summary>
+    ''' The price modifiers of every container, added up by name in the order first met, as the
+    ''' common's pricing modifiers (the configurator's dealer price is their sum): a temporary
+    ''' modifier or one no rule set is left out; a hidden one is not visible.
+    ''' </summary>
     Protected Overridable Sub CopyPriceModsToCommon()
+        Dim lContainers As New List(Of PriceModContainer)
+        For Each oUnit As PriceModContainer In m_lUnitPriceMods
+            lContainers.Add(oUnit)
+            For Each lSubUnits As List(Of PriceModContainer) In oUnit.lSubUnits.Values
+                lContainers.AddRange(lSubUnits)
+            Next
+        Next
+        lContainers.AddRange(m_lMullPriceMods)
+        lContainers.AddRange(m_lWindowsetPriceMods)
+        lContainers.Add(m_CommonPriceMods)
+        Dim lTotals As New List(Of ScriptPriceMod)
+        For Each oContainer As PriceModContainer In lContainers
+            For Each oMod As ScriptPriceMod In oContainer.lPriceMods
+                If oMod Is Nothing OrElse oMod.Temporary OrElse Not oMod.IsSet Then Continue For
+                Dim oTotal As ScriptPriceMod = lTotals.Find(Function(t) t.Name = oMod.Name)
+                If oTotal Is Nothing Then
+                    oTotal = New ScriptPriceMod(oMod.Name, oMod.Hidden, oMod.ID, Single.MinValue, Single.MaxValue, 0, oMod.Description, oMod.Category, oMod.Note)
+                    lTotals.Add(oTotal)
+                End If
+                oTotal.Value += oMod.Value
+            Next
+        Next
+        m_Common.PricingModifiers.Clear()
+        For Each oTotal As ScriptPriceMod In lTotals
+            m_Common.PricingModifiers.Add(New NameValue.clsNameValueVisible(oTotal.Name, oTotal.Value.ToString(Globalization.CultureInfo.InvariantCulture), Not oTotal.Hidden))
+        Next
     End Sub
+
+    ''' <summary>Runs the rules of the price book: the script's GeneratePriceMods_PB&lt;book&gt;, when it has one.</summary>
     Protected Overridable Sub GeneratePriceMods()
+        RunPriceBookMethod("GeneratePriceMods_PB")
     End Sub
+
+    ''' <summary>
+    ''' The quote's price book, switched while the book's ChoosePriceBook_PB&lt;book&gt; names another one
+    ''' not yet chosen; a container of price modifiers for each unit, mull and window set of the common,
+    ''' given the book's modifiers by its SetupPriceRules_PB&lt;book&gt;; then the book's rules, and the
+    ''' modifiers copied to the common.
+    ''' </summary>
     Protected Overridable Sub RunPricing()
+        PricingHistory.Clear()
+        m_iPriceBookID = CSSharedFunctions.GetPriceBookID(m_Common.LibraryObject)
+        Dim lChosen As New List(Of Integer)
+        Do While Not lChosen.Contains(m_iPriceBookID)
+            lChosen.Add(m_iPriceBookID)
+            Dim oChosen As Object = RunPriceBookMethod("ChoosePriceBook_PB")
+            If oChosen IsNot Nothing Then m_iPriceBookID = CInt(oChosen)
+        Loop
+        m_lUnitPriceMods.Clear()
+        For Each oWindow As AWindow In m_Common.Windows
+            m_lUnitPriceMods.Add(New PriceModContainer With {.ContainingUnit = oWindow})
+        Next
+        m_lMullPriceMods.Clear()
+        For Each oMull As Mull In m_Common.Mulls
+            m_lMullPriceMods.Add(New PriceModContainer With {.ContainingMull = oMull})
+        Next
+        m_lWindowsetPriceMods.Clear()
+        For Each oWindowset As AWindowset In m_Common.WindowSets
+            m_lWindowsetPriceMods.Add(New PriceModContainer With {.ContainingWindowset = oWindowset})
+        Next
+        m_CommonPriceMods = New PriceModContainer
+        RunPriceBookMethod("SetupPriceRules_PB")
+        GeneratePriceMods()
+        CopyPriceModsToCommon()
     End Sub
+
+    ''' <summary>Runs the script's public method of that name and the price book's ID; Nothing when there is none.</summary>
+    Private Function RunPriceBookMethod(ByVal MethodPrefix As String) As Object
+        Dim oMethod As Reflection.MethodInfo = [GetType]().GetMethod(MethodPrefix & m_iPriceBookID.ToString(), Type.EmptyTypes)
+        If oMethod Is Nothing Then Return Nothing
+        Return oMethod.Invoke(Me, Nothing)
+    End Function
 End Class
