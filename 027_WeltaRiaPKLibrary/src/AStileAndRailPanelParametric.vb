@@ -2,7 +2,7 @@
 ''' Base for stile-and-rail panels. It holds the grid position and the fixed-size and
 ''' fixed-position flags, and serializes them.
 ''' </summary>
-Public MustInherit Class AStileAndRailPanelParametric
+Partial Public MustInherit Class AStileAndRailPanelParametric
     Inherits AContainerParametric
 
 #Region "Class-Level Declarations"

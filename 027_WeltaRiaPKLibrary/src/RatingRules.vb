@@ -404,7 +404,7 @@ End Class
 ''' One rating rule row, with its size range, rating values and, through its requirement group, the
 ''' answers it requires.
 ''' </summary>
-Public Class RatingRule
+Partial Public Class RatingRule
     Private _iRatingGroupID As Integer
     Private _iRatingTypeID As Integer
     Private _oRatingType As RatingType

@@ -455,6 +455,7 @@ Partial Public Class SharedLibrary
         TopCenter = 8
         BottomCenter = 9
         Unknown = 10
+        If_Applicable = 11
     End Enum
 
     Structure AdvPerformanceCounter

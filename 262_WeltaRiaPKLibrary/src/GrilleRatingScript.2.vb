@@ -77,7 +77,7 @@ Partial Public Class GrilleRatingScript
                 If DynamicDefaultHelper.CurrentStringValue = "" Then
                     ' The stored value has the form "<company>::<PKVersion>". "Unknown" is
                     ' used when no company setting is returned.
-                    Dim strTemp1 As String = GetMilenixPKSetting(CommonConstants.MilenixPKSetting.CompanyName)
+                    Dim strTemp1 As String = CommonConstants.GetMilenixPKSetting(CommonConstants.MilenixPKSetting.CompanyName)
                     If strTemp1 Is Nothing Then
                         strTemp1 = "Unknown"
                     End If

@@ -319,7 +319,7 @@ Partial Public Class GrilleRatingScript
         Dim UnitModel As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Model")
         Dim HoppeLockType As String = GetQuestionCurrentBackEndValue(SourceWindow, "Hardware-Accessories", "Hoppe Lock")
         ' The sill is read from the parent wrapping, not from the window itself.
-        Dim DoorSillType As String = GetQuestionCurrentBackEndValue(SourceWindow.ParentWrapping, "Casing-Jambs-Trim", "Door Sill")
+        Dim DoorSillType As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(SourceWindow.ParentWrapping, "Casing-Jambs-Trim", "Door Sill")
         Dim PGRating As Single = 0
 
         Dim q As Question = Nothing

@@ -13,6 +13,7 @@ namespace WeltaRia
         MatchLowerUnit,
         Custom,
         CustomAlignment,
+        StackComplete,
     }
 
     public class GridPositionList : System.Collections.Generic.List<GridPosition>

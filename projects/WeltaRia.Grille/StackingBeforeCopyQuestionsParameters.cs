@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>What the configurator hands a PK library's script hook (see its overrides).</summary>
-    public class StackingBeforeCopyQuestionsParameters
+    public partial class StackingBeforeCopyQuestionsParameters
     {
     }
 }

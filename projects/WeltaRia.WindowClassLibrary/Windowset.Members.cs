@@ -83,7 +83,7 @@ namespace WeltaRia
             return StandardID;
         }
         public bool CustomMulling { get; set; }
-        public bool HideAlignedWithMull { get; set; }
+        public override bool HideAlignedWithMull { get; set; }
         public bool HideCommonFrameMull { get; set; }
         public bool AutoCalculateWindowStartY { get { return bAutoCalculateWindowStartY; } set { bAutoCalculateWindowStartY = value; } }
         public override string VisualIndicator { get; set; }

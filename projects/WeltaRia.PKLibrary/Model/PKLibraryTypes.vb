@@ -31,13 +31,13 @@ Public Enum StatusErrorLevels
     HardError
 End Enum
 
-''' <summary>The grille applications the PK libraries name by index.</summary>
+''' <summary>The grille applications the PK libraries name by index: their GAIs, as CommonConstants.GetGrilleAppBackEndValue names them.</summary>
 Public Enum GrillAppIndex
-    GrilleBetweenGlass
-    GrilleInBetweenAirSpace
-    NOGA
-    Perfect_Divided_Lites
-    True_Divided_Lites
+    GrilleBetweenGlass = 5
+    GrilleInBetweenAirSpace = 10
+    NOGA = 0
+    Perfect_Divided_Lites = 15
+    True_Divided_Lites = 20
 End Enum
 
 ''' <summary>The grille patterns the PK libraries name by index.</summary>

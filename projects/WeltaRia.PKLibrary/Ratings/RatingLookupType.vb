@@ -4,4 +4,9 @@ Public Enum RatingLookupType
   Positive
   Negative
   Both
+  ' The names 262's grille rating script reads the same kinds by.
+  OverallValue = Overall
+  PositiveValue = Positive
+  NegativeValue = Negative
+  PositiveNegativeValue = Both
 End Enum

@@ -30,10 +30,12 @@ Partial Public MustInherit Class NonCS_WindowQuestionFiltering
 
     ''' <summary>The grille application a custom question filter condition is evaluated for.</summary>
     Public Class CustomGrilleAppQuestionFilterConditionParam
+        Public Property GrilleApp As AGrilleApp
     End Class
 
     ''' <summary>The wrapping a custom question filter condition is evaluated for.</summary>
     Public Class CustomWrappingQuestionFilterConditionParam
+        Public Property Wrapping As AVSAWrapping
     End Class
 
     ''' <summary>The wrapping a custom question filter action runs on.</summary>

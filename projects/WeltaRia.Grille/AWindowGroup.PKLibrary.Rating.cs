@@ -1,0 +1,8 @@
+namespace WeltaRia
+{
+    public partial class AWindowGroup
+    {
+        /// <summary>Set by a PK library when a change (262's "Force Mull Break") asks the group's StartYs to be worked out again.</summary>
+        public bool ForceCalculateStartYs { get; set; }
+    }
+}

@@ -1,0 +1,9 @@
+namespace WeltaRia
+{
+    /// <summary>Whether a mull's option was answered by the user (the 0 or 1 a mull's XML keeps), as 114 and 262 name it.</summary>
+    public enum MullCustomAnswer
+    {
+        No,
+        Yes
+    }
+}

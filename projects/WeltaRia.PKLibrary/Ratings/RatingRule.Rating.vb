@@ -1,0 +1,7 @@
+' What 262's grille rating script reads of a rating rule and no part holds.
+Partial Public Class RatingRule
+
+    ''' <summary>The rule's extra field, shown on the unit's rating question; no part gives its column, so it is empty.</summary>
+    Public Property ExtrField As String = ""
+
+End Class
