@@ -34,6 +34,7 @@ namespace TenTec.Windows.iGridLib
                 column.SortMode = DataGridViewColumnSortMode.NotSortable;
                 column.ReadOnly = style != null && style.ReadOnly == iGBool.True;
                 m_oOwner.Grid.Columns.Add(column);
+                iGCol.Of(m_oOwner, column).ApplyPattern(pattern);
             }
 
             m_oOwner.ApplyAutoWidth();

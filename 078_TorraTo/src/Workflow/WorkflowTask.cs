@@ -131,8 +131,12 @@ namespace TorraTo.Workflow
         {
             int index1 = WorkflowTabControl.TabPages.IndexOf(tp1);
             int index2 = WorkflowTabControl.TabPages.IndexOf(tp2);
-            WorkflowTabControl.TabPages[index1] = tp2;
-            WorkflowTabControl.TabPages[index2] = tp1;
+            // Each page is taken out and put in at the other's place: Mono's TabControl drops the
+            // page a page is assigned over, so the two are not assigned across.
+            WorkflowTabControl.TabPages.Remove(tp2);
+            WorkflowTabControl.TabPages.Insert(index1, tp2);
+            WorkflowTabControl.TabPages.Remove(tp1);
+            WorkflowTabControl.TabPages.Insert(index2, tp1);
         }
 
         public clsApplicationObject AppObject

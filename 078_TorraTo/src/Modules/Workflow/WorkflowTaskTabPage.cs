@@ -497,7 +497,7 @@ namespace TorraTo.Modules.Workflow
                     {
                         conn.Open();
                         InsertIntoProcessQueue(guid,  oTask.QuoteID, conn);
-                        result = m_oWFHelper.CompleteTask(oQuoteInfo, tmpTask, false,true);
+                        result = m_oWFHelper.CompleteTask(oQuoteInfo, tmpTask, false);
 
                         // Only a successful completion is saved. The quote is unlocked either way.
                         if (result.Success)

@@ -1,0 +1,22 @@
+// Members of the iGrid stand-in's column collection (see iGrid.cs) that 078's workflow tasks tab
+// calls: a text column added by key and header text.
+using System.Windows.Forms;
+
+namespace TenTec.Windows.iGridLib
+{
+    public partial class iGColCollection
+    {
+        public iGCol Add(string key, string text)
+        {
+            return Insert(Count, key, text);
+        }
+
+        public iGCol Insert(int index, string key, string text)
+        {
+            DataGridViewColumn column = new DataGridViewTextBoxColumn { Name = key, HeaderText = text, SortMode = DataGridViewColumnSortMode.NotSortable };
+            m_oOwner.Grid.Columns.Insert(index, column);
+            m_oOwner.ApplyAutoWidth();
+            return iGCol.Of(m_oOwner, column);
+        }
+    }
+}

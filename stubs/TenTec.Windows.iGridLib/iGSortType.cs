@@ -1,0 +1,10 @@
+// Stand-in for 10Tec iGrid's sort types (see iGrid.cs): what a column's rows are sorted by.
+namespace TenTec.Windows.iGridLib
+{
+    public enum iGSortType
+    {
+        ByValue,
+        ByAuxValue,
+        None
+    }
+}
