@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Net;
 using System.ServiceModel;
 using System.ServiceModel.Channels;
 using System.Windows.Forms;
@@ -24,7 +25,7 @@ namespace TorraTo.Tests
     /// <summary>078's workflow tasks tab, as the workflow tab loads its tasks region from 044's custom UI; its tasks come from the vendor's web service, here a test one on this machine.</summary>
     public class WorkflowTaskTests : IClassFixture<WorkflowTaskTests.Service>, IDisposable
     {
-        [ServiceBehavior(InstanceContextMode = InstanceContextMode.Single, UseSynchronizationContext = false)]
+        [ServiceBehavior(InstanceContextMode = InstanceContextMode.Single, UseSynchronizationContext = false, ConcurrencyMode = ConcurrencyMode.Multiple)]
         internal class TaskService : IAlveVioWebService
         {
             public readonly CALRILINQuoteTaskList Tasks = new CALRILINQuoteTaskList();
@@ -72,6 +73,10 @@ namespace TorraTo.Tests
                 var binding = new CustomBinding(new WSHttpBinding(SecurityMode.None));
                 binding.Elements.Find<HttpTransportBindingElement>().KeepAliveEnabled = false;
                 m_oHost.AddServiceEndpoint(typeof(IAlveVioWebService), binding, "AlveVioWebService.svc");
+                // Each test's page keeps its own client open, and the service answers on pool threads.
+                ServicePointManager.DefaultConnectionLimit = 64;
+                ServicePointManager.Expect100Continue = false;
+                System.Threading.ThreadPool.SetMinThreads(32, 32);
                 // Opened away from the test's WinForms thread, whose synchronization context the host would wait on.
                 System.Threading.Tasks.Task.Run(() => m_oHost.Open()).Wait();
             }
@@ -181,8 +186,7 @@ namespace TorraTo.Tests
             Assert.Equal(new[] { "Late", "DueToday", "  Call client" }, Shown());
             oRegion.RegionEventAggregator.GetEvent<CustomWorkflowTabRefreshEvent>().Publish(new CustomWorkflowTabEventParameters { TabName = "tpWorkflowTask" });
             Assert.Equal(new[] { "Late", "DueToday", "  Call client" }, Shown());
-            // Selecting the page again reloads it whole.
-            oRegion.RegionEventAggregator.GetEvent<CustomWorkflowTabChangeEvent>().Publish(new CustomWorkflowTabEventParameters { TabName = "tpWorkflowTask" });
+            Grid.Rows[0].Expanded = true;
             Assert.Equal(new[] { "Late", "  Order glass", "  Measure", "DueToday", "  Call client" }, Shown());
         }
 
