@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Threading;
 using System.Threading.Tasks;
 using System.Windows.Forms;
 using TormeVex.Brands;
@@ -9,6 +10,8 @@ using WeltaRiaEditor.ClientDiscounts;
 using WeltaRiaEditor.Parts;
 using WeltaRiaEditor.ProductGroups;
 using ZALDETIA.ApplicationObject;
+using ZALDETIA.CreateLocalDatabase;
+using ZALDETIA.ZalnoTix.DrawingDiscovery.UI;
 
 namespace WeltaRiaEditor
 {
@@ -421,7 +424,60 @@ namespace WeltaRiaEditor
         private void menuTemplatesDoorModels_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void miAbout_Click(object sender, EventArgs e) { MessageBox.Show(this, Strings.ApplicationName + " " + Application.ProductVersion, Strings.ApplicationName); }
         private void miRunBomGen_Click(object sender, EventArgs e) { RunTool("BOM Generator.exe"); }
-        private void miRunCreateLocal_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        /// <summary>
+        /// Run Create Local: 107's publish copies the selected brand's SQL Server database (the main
+        /// one for the default brand) into the local database in the user's files, a brand's into
+        /// its own folder as 036 does, on a worker thread whose progress 020's progress box shows;
+        /// Retry begins again at the table that failed.
+        /// </summary>
+        private void miRunCreateLocal_Click(object sender, EventArgs e)
+        {
+            try
+            {
+                Brand brand = cboBrandFilter.SelectedIndex > 0 ? (Brand)cboBrandFilter.SelectedItem : null;
+                string destDir = brand == null ? AppObject.UserFilesPath : Path.Combine(AppObject.UserFilesPath, brand.BackendName);
+                Directory.CreateDirectory(destDir);
+                DataProviderType providerType = AppObject.DataAccess.IsSqlLiteEnabled() ? DataProviderType.SQLite : DataProviderType.OleDb;
+                PublishNewVersion publish = new PublishNewVersion(brand == null ? m_oConfig.ParadigmPlusConnectionString : brand.SqlConnectionString,
+                    destDir, AppObject.ApplicationPath, false, m_oConfig, false);
+                CLDThreadParameters parameters = new CLDThreadParameters(null, null, cboBrandFilter.SelectedIndex, null);
+                do
+                {
+                    using (ZALDETIAThreadBox3 box = new ZALDETIAThreadBox3(Strings.CreateLocal, Strings.CreateLocal, false))
+                    {
+                        parameters.Callback = box;
+                        parameters.InputRestartTableName = parameters.OutputRestartTableName;
+                        box.SetDatabaseName(destDir);
+                        new Thread(() => CreateLocal(publish, providerType, parameters)) { IsBackground = true }.Start();
+                        if (box.ShowDialog(this) != DialogResult.Retry)
+                            break;
+                    }
+                } while (true);
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(this, ex.Message, Strings.ApplicationName);
+            }
+        }
+
+        /// <summary>Create Local's worker: the publish's messages and counts go to the progress box, and a failed table is kept for Retry.</summary>
+        private static void CreateLocal(PublishNewVersion publish, DataProviderType providerType, CLDThreadParameters parameters)
+        {
+            IASIProgressCallback3 box = parameters.Callback;
+            box.Initialize();
+            EventHandler text = (s, e) => box.SetText(publish.Message);
+            EventHandler count = (s, e) => box.SetRecordCount(publish.recordCount);
+            EventHandler current = (s, e) => box.SetCurrentRecordNumber(publish.currentRecord);
+            publish.StatusMessage += text;
+            publish.RecordCount += count;
+            publish.CurrentRecord += current;
+            bool done = publish.DoVersion(parameters.InputRestartTableName, providerType, parameters);
+            publish.StatusMessage -= text;
+            publish.RecordCount -= count;
+            publish.CurrentRecord -= current;
+            parameters.OutputRestartTableName = publish.FailedTableName;
+            box.SetWorkCompleted(done, !done && publish.FailedTableName != null);
+        }
         private void miRunEDMLDesigner_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void miRunTestHarness_Click(object sender, EventArgs e) { RunTool("PKTestHarness.exe"); }
         private void mmuSimpleDrawingRules_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
@@ -471,7 +527,15 @@ namespace WeltaRiaEditor
         private void mnuTemplatesDimensionCallSizeGroups_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTemplatesEntryDoorGlassDefinitions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTemplatesEntryDoorGroups_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuTemplatesEntryDoorOffsets_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesEntryDoorOffsets_Click(object sender, EventArgs e)
+        {
+            ShowScreen(() =>
+            {
+                DrawingOffsetsForm screen = new DrawingOffsetsForm();
+                screen.Initialize(AppObject.AppIcon, AppObject.ChangeControl, false, AppObject.DataAccess);
+                return screen;
+            });
+        }
         private void mnuTemplatesEntryDoorSetupCallSizeGroups_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTemplatesEntryDoorSetupQuestions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTemplatesEntryDoorSlabDefinitions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }

@@ -13,6 +13,7 @@ namespace WeltaRiaEditor
         internal const string TerminalServicesStartupFailureMessage = "The terminal services start-up failed.";
         internal const string MissingAutoloader = "The Autoloader could not be found in the client folder.";
         internal const string ScreenNotAvailable = "The screen \"{0}\" is not available.";
+        internal const string CreateLocal = "Create Local Database";
         internal const string ToolNotFound = "{0} was not found in the client folder.";
         internal const string SelectWindowSet = "Select a window set first.";
         internal const string ConfirmDeleteWindowSet = "Delete the window set \"{0}\"?";

@@ -24,6 +24,7 @@ namespace WeltaRiaEditor.Tests
                 object result = Answers.TryGetValue(call.MethodName, out var answer) ? answer
                     : type == typeof(NFRCConfiguration) ? new NFRCConfiguration(null)
                     : type == typeof(void) || type == typeof(string) ? null
+                    : type.IsArray ? Array.CreateInstance(type.GetElementType(), 0)
                     : type.IsValueType || type.GetConstructor(Type.EmptyTypes) != null ? Activator.CreateInstance(type) : null;
                 return new System.Runtime.Remoting.Messaging.ReturnMessage(result, call.Args, call.Args.Length, call.LogicalCallContext, call);
             }

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Net;
+using System.Reflection;
 using System.Windows.Forms;
 using Xunit;
 using WeltaRia;
@@ -116,24 +117,60 @@ namespace WeltaRiaEditor.Program.Tests
             form.Close();
         }
 
-        [Fact]
-        public void HandlersOfFiveMenusOpenTheirScreensOverTheEditorsAppObject()
+        /// <summary>
+        /// FormMain over the editor's app object with its data access in memory, shown; its load
+        /// still reads the brands from the catalog, which is not here.
+        /// </summary>
+        private FormMain OpenInMemory(EditorAppObject editor)
         {
-            // FormMain's editor app object is the one over a data access in memory; its load still
-            // reads the brands from the catalog, which is not here. One window set is selected.
             PKToolsConfig config = new PKToolsConfig(PKToolsConfig.PKTools.PKToolsEditor);
             clsApplicationObject appObject = new clsApplicationObject { AppPath = m_sApp, AppConfig = new clsApplicationConfiguration(m_sApp), User = new clsUser { UserID = Guid.NewGuid(), UserName = "demo" } };
             FormMain form = new FormMain(config, appObject);
-            System.Reflection.FieldInfo field = typeof(FormMain).GetField("m_oEditorAppObject", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
-            field.SetValue(form, EditorMemory.Editor());
+            EditorField.SetValue(form, editor);
             MessageBoxCloser.Answer(() => form.Show(), f => DialogResult.OK);
+            return form;
+        }
+
+        private static readonly FieldInfo EditorField = typeof(FormMain).GetField("m_oEditorAppObject", BindingFlags.NonPublic | BindingFlags.Instance);
+
+        [Fact]
+        public void HandlersOfSixMenusOpenTheirScreensOverTheEditorsAppObject()
+        {
+            FormMain form = OpenInMemory(EditorMemory.Editor());
             ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
             var opened = new List<string>();
-            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues" })
+            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesEntryDoorOffsets" })
                 MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f => { opened.Add(f.GetType().Name); return DialogResult.Cancel; });
-            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList" }, opened);
+            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "DrawingOffsetsForm" }, opened);
             // The in-memory app object has no preferences to save when FormMain closes.
-            field.SetValue(form, null);
+            EditorField.SetValue(form, null);
+            form.Close();
+        }
+
+        [Fact]
+        public void RunCreateLocalShowsTheSourceServersRefusalInItsProgressBoxAndKeepsNoLocalDatabase()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["IsSqlLiteEnabled"] = true;
+            EditorAppObject editor = EditorMemory.Editor(dataAccess);
+            typeof(EditorAppObject).GetField("<UserFilesPath>k__BackingField", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(editor, m_sApp);
+            FormMain form = OpenInMemory(editor);
+            var log = new List<string>();
+            MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == "miRunCreateLocal").PerformClick(), box =>
+            {
+                // The box waits for its worker to end before it is answered.
+                FieldInfo worker = box.GetType().GetField("targetThread", BindingFlags.NonPublic | BindingFlags.Instance);
+                while (!(worker.GetValue(box) is System.Threading.Thread thread) || thread.IsAlive)
+                {
+                    Application.DoEvents();
+                    System.Threading.Thread.Sleep(10);
+                }
+                log.AddRange(((ListBox)box.Controls.Find("listBox1", true)[0]).Items.Cast<string>());
+                return DialogResult.Cancel;
+            });
+            Assert.Equal(new[] { "Begin creating local database", "", NoCatalog }, log);
+            Assert.False(File.Exists(Path.Combine(m_sApp, "ParadigmPlus.db3")));
+            EditorField.SetValue(form, null);
             form.Close();
         }
 
