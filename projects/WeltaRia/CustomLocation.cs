@@ -10,6 +10,10 @@ namespace WeltaRia
         Library,
         NonLibrary,
         Opposite,
-        Inline
+        Inline,
+        both,
+        neither,
+        side,
+        top
     }
 }

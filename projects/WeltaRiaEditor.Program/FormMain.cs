@@ -520,7 +520,13 @@ namespace WeltaRiaEditor
         private void mnuSettingsNomenclature_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuSettingsRoom_Click(object sender, EventArgs e) { ShowScreen(() => new FormRoomEditor(AppObject)); }
         private void mnuSizeRecommendationAwardsSetup_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuStackingProcess_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuStackingProcess_Click(object sender, EventArgs e)
+        {
+            if (sender == mnuStackingBreakout)
+                ShowScreen(() => new frmStackingBreakout(AppObject));
+            else
+                ScreenNotAvailable(sender);
+        }
         private void mnuTempaltesLimitations_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTemplatesDefintions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTemplatesDimensionCallSizeGridHeaders_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }

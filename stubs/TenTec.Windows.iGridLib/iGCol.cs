@@ -4,7 +4,7 @@ using System.Windows.Forms;
 
 namespace TenTec.Windows.iGridLib
 {
-    public class iGCol
+    public partial class iGCol
     {
         private readonly DataGridViewColumn m_oColumn;
 

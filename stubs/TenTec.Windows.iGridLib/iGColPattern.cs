@@ -1,7 +1,7 @@
 // Stand-in for 10Tec iGrid's column pattern (see iGrid.cs): what a new column is made from.
 namespace TenTec.Windows.iGridLib
 {
-    public class iGColPattern
+    public partial class iGColPattern
     {
         /// <summary>The column's key, by which its cells are found.</summary>
         public string Key { get; set; }

@@ -4,6 +4,7 @@ namespace TenTec.Windows.iGridLib
     public enum iGControlPaintAppearance
     {
         Default,
-        Office2010
+        Office2010,
+        StyleFlat
     }
 }

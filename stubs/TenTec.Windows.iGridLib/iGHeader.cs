@@ -1,7 +1,7 @@
 // Stand-in for 10Tec iGrid's column header area (see iGrid.cs).
 namespace TenTec.Windows.iGridLib
 {
-    public class iGHeader
+    public partial class iGHeader
     {
         public int Height { get; set; }
     }

@@ -97,6 +97,8 @@ namespace WeltaRiaEditor.Program.Tests
         {
             FormMain form = Open(out _);
             Assert.Equal(new[] { NoCatalog }, Click(form, "mnuCommon"));
+            // The stacking breakout reads its window sets from the catalog as it loads.
+            Assert.Equal(new[] { NoCatalog }, Click(form, "mnuStackingBreakout"));
             Assert.False(form.IsDisposed);
             form.Close();
         }

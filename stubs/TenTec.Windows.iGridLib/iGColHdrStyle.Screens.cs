@@ -1,0 +1,8 @@
+// Members of the iGrid stand-in's column header style (see iGrid.cs) that 239's stacking breakout calls.
+namespace TenTec.Windows.iGridLib
+{
+    public partial class iGColHdrStyle
+    {
+        public iGContentAlignment TextAlign { get; set; }
+    }
+}

@@ -1,0 +1,16 @@
+// Members of the iGrid stand-in's column pattern (see iGrid.cs) that 239's stacking breakout calls.
+namespace TenTec.Windows.iGridLib
+{
+    public partial class iGColPattern
+    {
+        /// <summary>A pattern comes with its own header style, which its callers set.</summary>
+        public iGColPattern()
+        {
+            ColHdrStyle = new iGColHdrStyle(false);
+        }
+
+        public bool AllowGrouping { get; set; }
+
+        public bool AllowMoving { get; set; }
+    }
+}
