@@ -9,8 +9,6 @@ namespace TenTec.Windows.iGridLib
             ColHdrStyle = new iGColHdrStyle(false);
         }
 
-        public bool AllowGrouping { get; set; }
-
         public bool AllowMoving { get; set; }
     }
 }
