@@ -16,26 +16,43 @@ namespace WeltaRia
         /// <summary>
         /// Regroups the windows mulled together: one group per window set, over its windows and
         /// the mulls between them, or one per window when each wrap unit is looked at separately.
+        /// A group is the data access's unit of the first window's wrap ID, with the brand's
+        /// common and wrapping classes over the same windows; a plain unit without a data access
+        /// or a wrap ID (a window read back from a line's text keeps none).
         /// </summary>
         public virtual void CalcMullWindowGroups(bool LookAtWrapUnitSeparately)
         {
+            AMullWindowGroup NewUnit(AWindowset windowset, System.Collections.Generic.List<AWindow> windows, MullList mulls)
+            {
+                int wrapID = windows.Count > 0 ? windows[0].WrapID : 0;
+                AMullWindowGroup unit = (DataAccess == null || wrapID == 0 ? null : DataAccess.GetMullWindowGroup(wrapID, windows[0].WID, windowset.WSID) as AMullWindowGroup)
+                    ?? new AMullWindowGroup { ID = System.Guid.NewGuid(), WrapID = wrapID };
+                unit.Windows.AddRange(windows);
+                unit.Mulls.AddRange(mulls);
+                if (unit.CommonDLL != null)
+                {
+                    unit.CommonDLL.Windows.AddRange(windows);
+                    unit.CommonDLL.WindowSets.Add(windowset);
+                    unit.CommonDLL.Mulls.AddRange(mulls);
+                }
+                if (unit.WrappingDLL != null)
+                {
+                    unit.WrappingDLL.Windows.AddRange(windows);
+                    unit.WrappingDLL.WindowSets.Add(windowset);
+                }
+                return unit;
+            }
+
             mullWindowGroups.Clear();
             foreach (AWindowset windowset in WindowSets)
             {
                 if (LookAtWrapUnitSeparately)
                 {
                     foreach (AWindow window in windowset.Windows)
-                    {
-                        AMullWindowGroup single = new AMullWindowGroup { ID = System.Guid.NewGuid(), WrapID = window.WrapID };
-                        single.Windows.Add(window);
-                        mullWindowGroups.Add(single);
-                    }
+                        mullWindowGroups.Add(NewUnit(windowset, new System.Collections.Generic.List<AWindow> { window }, new MullList()));
                     continue;
                 }
-                AMullWindowGroup group = new AMullWindowGroup { ID = System.Guid.NewGuid() };
-                group.Windows.AddRange(windowset.Windows);
-                group.Mulls.AddRange(windowset.mulls);
-                mullWindowGroups.Add(group);
+                mullWindowGroups.Add(NewUnit(windowset, new System.Collections.Generic.List<AWindow>(windowset.Windows), windowset.mulls));
             }
         }
 

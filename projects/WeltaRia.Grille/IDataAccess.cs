@@ -33,6 +33,9 @@ namespace WeltaRia.Data
         /// <summary>The wrapping class of the wrap ID, which a window group mulls with.</summary>
         object GetMullWindowGroupClass(int WrapID);
 
+        /// <summary>A unit of the wrap ID, with the brand's common and wrapping classes.</summary>
+        object GetMullWindowGroup(int WrapID, int WID, int WSID);
+
         /// <summary>The PK's version, and the folders of the PK and of the program.</summary>
         int PKVersion { get; }
         string PKPath { get; }

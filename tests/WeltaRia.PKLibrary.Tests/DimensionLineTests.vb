@@ -142,6 +142,10 @@ Public Class DimensionLineTests
             Return Nothing
         End Function
 
+        Public Function GetMullWindowGroup(ByVal WrapID As Integer, ByVal WID As Integer, ByVal WSID As Integer) As Object Implements WeltaRia.Data.IDataAccess.GetMullWindowGroup
+            Return Nothing
+        End Function
+
         Public Function LookupPricingAttr(ByVal PriceCode As String, ByVal PriceGroup As String, ByVal Attr1 As String, ByVal Attr2 As String) As Single Implements WeltaRia.Data.IDataAccess.LookupPricingAttr
             Return 0
         End Function

@@ -53,6 +53,10 @@ Public Class WindowGroupTests
             Return New TestWrapping
         End Function
 
+        Public Function GetMullWindowGroup(ByVal WrapID As Integer, ByVal WID As Integer, ByVal WSID As Integer) As Object Implements WeltaRia.Data.IDataAccess.GetMullWindowGroup
+            Return Nothing
+        End Function
+
         Public Property DebugMode As Boolean Implements WeltaRia.Data.IDataAccess.DebugMode
         Public Property CreatingPKCache As Boolean Implements WeltaRia.Data.IDataAccess.CreatingPKCache
 

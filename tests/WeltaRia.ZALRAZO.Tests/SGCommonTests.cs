@@ -32,6 +32,7 @@ namespace WeltaRia.ZALRAZO.Tests
             public object GetGrilleAppClass(int GAI, string monikeranddll) { return null; }
             public object GetGrillePatternClass(int GPI, string monikeranddll) { return null; }
             public object GetMullWindowGroupClass(int WrapID) { return null; }
+            public object GetMullWindowGroup(int WrapID, int WID, int WSID) { return null; }
             public object GetPKLibrary(int ID, string ClassName) { return null; }
             public ArrayList GetStainedGlassList() { return Glasses; }
             public int PKVersion { get { return 0; } }

@@ -159,7 +159,10 @@ namespace ZALDETIA.CallOldParadigm.Tests
                     "CREATE TABLE Answers (AnswerID text, Visible int, DisplayName text, StringValue text, FloatValue real, AnswerOrder int, BackendName text, HelpImage text, HelpDescription text)",
                     "INSERT INTO Answers VALUES ('" + Guid.NewGuid() + "', 1, 'White', 'WHITE', 0, 1, 'WHITE', '', ''), ('" + Guid.NewGuid() + "', 1, 'Black', 'BLACK', 40, 2, 'BLACK', '', '')",
                     "CREATE TABLE WindowQuestionsToAnswers (WindowID int, QuestionID text, AnswerID text, leadtime int)",
-                    "INSERT INTO WindowQuestionsToAnswers SELECT 12, '" + color + "', AnswerID, 0 FROM Answers");
+                    "INSERT INTO WindowQuestionsToAnswers SELECT 12, '" + color + "', AnswerID, 0 FROM Answers",
+                    "CREATE TABLE WrappingQuestionGroups (GroupID text, GroupName text, BackendName text, GroupOrder int)",
+                    "CREATE TABLE WrappingQuestions (QuestionID text, GroupID text, QuestionOrder int)",
+                    "CREATE TABLE WrapToQuestions (WrapID int, QuestionID text, DefaultAnswer text)");
 
                 // The brand's PK scripts, compiled over the model's generic classes; its window group class is 074's, from the build.
                 CompilePK(Path.Combine(pkFolder, "ws", "WS7.dll"), "namespace WeltaRia.LoadedWindowSets { public class WSID7 : WeltaRia.Windowset { public WSID7() { SeriesName = \"Classic\"; } " +
@@ -168,7 +171,12 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 CompilePK(Path.Combine(pkFolder, "library", "Library.dll"), "namespace WeltaRia.Library { public class Library : WeltaRia.VSALibrary { } }");
                 Directory.CreateDirectory(Path.Combine(pkFolder, "windowgroup"));
                 File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WindowGroup.dll"), Path.Combine(pkFolder, "windowgroup", "WindowGroup.dll"));
-                CompilePK(Path.Combine(pkFolder, "common", "Common.dll"), "namespace WeltaRia.Common { public class Common : WeltaRia.AVSACommon { } }");
+                // The brand's unit: its wrapping class, and its common's description and price rules over the unit's window.
+                CompilePK(Path.Combine(pkFolder, "wrap", "WRAP1.dll"), "namespace WeltaRia.Wrapping { public class WRAP1 : WeltaRia.AVSAWrapping { } }");
+                CompilePK(Path.Combine(pkFolder, "common", "Common.dll"), "namespace WeltaRia.Common { public class Common : WeltaRia.AVSACommon { " +
+                    "WeltaRia.Answer Color { get { return ((WeltaRia.AWindow)Windows[0]).QuestionGroups.FindQuestion(\"COLOR\").CurrentAnswer; } } " +
+                    "public override void GenerateDescriptions() { ShortDescription = \"Double Hung, \" + Color.DisplayName; } " +
+                    "public override void Pricing() { PricingModifiers.Clear(); PricingModifiers.Add(new TormeVex.NameValue.clsNameValueVisible(\"Base\", (100 + Color.FloatValue).ToString(), true)); } } }");
 
                 CallConfigurator callConfigurator = new CallConfigurator(newest, null, localData, null, Guid.Empty, null, null);
                 CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
@@ -179,6 +187,9 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 Assert.Contains("<wsid Value=\"7\"", line.UnitConfiguration);
                 Assert.Contains("<wid Value=\"12\" />", line.UnitConfiguration);
                 Assert.Contains("<answername Value=\"White\" />", line.UnitConfiguration);
+                // The unit is described and priced by the brand's common.
+                Assert.Equal("Double Hung, White", line.LineItems[0].Description);
+                Assert.Equal(100f, line.LineItems[0].DealerPrice);
 
                 // A window set the brand lacks makes no line.
                 parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 8 };

@@ -1,7 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>The configurator's display texts (Strings.resx): its messages about brands, local databases and unit conversions.</summary>
-    public class Strings
+    internal class Strings
     {
         private static readonly System.Resources.ResourceManager ResourceManager =
             new System.Resources.ResourceManager("WeltaRia.Strings", typeof(Strings).Assembly);

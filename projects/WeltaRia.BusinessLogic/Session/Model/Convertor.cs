@@ -194,6 +194,9 @@ namespace WeltaRia.BusinessLogic
             AVSACommon common = group.CommonDLL;
             if (common != null)
             {
+                // The unit's common describes and prices it first, as 172's new line runs it.
+                common.GenerateDescriptions();
+                common.Pricing();
                 item.Description = common.ShortDescription ?? string.Empty;
                 item.ProductCode = common.ProductCode ?? string.Empty;
                 item.CategoryCode = common.CategoryCode;
