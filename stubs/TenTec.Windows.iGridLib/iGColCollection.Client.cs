@@ -13,7 +13,7 @@ namespace TenTec.Windows.iGridLib
 
         public iGCol Insert(int index, string key, string text)
         {
-            DataGridViewColumn column = new DataGridViewTextBoxColumn { Name = key, HeaderText = text, SortMode = DataGridViewColumnSortMode.NotSortable };
+            DataGridViewColumn column = NewTextColumn(key, text);
             m_oOwner.Grid.Columns.Insert(index, column);
             m_oOwner.ApplyAutoWidth();
             return iGCol.Of(m_oOwner, column);

@@ -15,7 +15,7 @@ namespace TenTec.Windows.iGridLib
         /// <summary>A text column headed by the text, its header aligned as the pattern's header style says; the frozen area holds it where its index falls.</summary>
         public iGCol Add(string text, iGColPattern pattern)
         {
-            DataGridViewColumn column = new DataGridViewTextBoxColumn { Name = pattern.Key, HeaderText = text, SortMode = DataGridViewColumnSortMode.NotSortable };
+            DataGridViewColumn column = NewTextColumn(pattern.Key, text);
             if (pattern.ColHdrStyle != null)
                 column.HeaderCell.Style.Alignment = (DataGridViewContentAlignment)Enum.Parse(typeof(DataGridViewContentAlignment), pattern.ColHdrStyle.TextAlign.ToString());
             m_oOwner.Grid.Columns.Add(column);

@@ -12,6 +12,12 @@ namespace TenTec.Windows.iGridLib
             m_oOwner = owner;
         }
 
+        /// <summary>A text column under the key, headed by the text, that the user can't sort.</summary>
+        private static DataGridViewColumn NewTextColumn(string key, string text)
+        {
+            return new DataGridViewTextBoxColumn { Name = key, HeaderText = text, SortMode = DataGridViewColumnSortMode.NotSortable };
+        }
+
         /// <summary>Adds one column a pattern: a check box column for a Check style, else a text
         /// column, read-only when its style says so.</summary>
         public void AddRange(iGColPattern[] patterns)
