@@ -133,4 +133,30 @@ namespace WeltaRia.ClientApplication
             DialogResult = DialogResult.OK;
         }
     }
+
+    /// <summary>The new-quote form: the new quote's project and quote name.</summary>
+    public class FormNewQuote : Form
+    {
+        private readonly TextBox m_oProjectName = new TextBox { Name = "ProjectName", Dock = DockStyle.Top };
+        private readonly TextBox m_oQuoteName = new TextBox { Name = "QuoteName", Dock = DockStyle.Top };
+
+        public FormNewQuote(Icon Icon, string ProjectName, string QuoteName)
+        {
+            this.Icon = Icon;
+            Text = "New Quote";
+            ClientSize = new Size(320, 110);
+            m_oProjectName.Text = ProjectName;
+            m_oQuoteName.Text = QuoteName;
+            Button oOK = new Button { Text = "OK", Dock = DockStyle.Bottom, DialogResult = DialogResult.OK };
+            Controls.Add(m_oQuoteName);
+            Controls.Add(new Label { Text = "Quote name", Dock = DockStyle.Top });
+            Controls.Add(m_oProjectName);
+            Controls.Add(new Label { Text = "Project name", Dock = DockStyle.Top });
+            Controls.Add(oOK);
+            AcceptButton = oOK;
+        }
+
+        public string ProjectName { get { return m_oProjectName.Text; } }
+        public string QuoteName { get { return m_oQuoteName.Text; } }
+    }
 }

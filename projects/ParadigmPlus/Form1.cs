@@ -52,6 +52,8 @@ namespace WeltaRia.ClientApplication
                 m_oVendorHost.Initalize();
                 VendorRemoteHost.QuoteAction += VendorHost_QuoteAction;
                 VendorRemoteHost.ShutdownApplication += VendorHost_ShutdownApplication;
+                VendorRemoteHost.CreateNewQuote += VendorHost_CreateNewQuote;
+                VendorRemoteHost.EditQuote += VendorHost_EditQuote;
             }
         }
 
@@ -124,7 +126,7 @@ namespace WeltaRia.ClientApplication
         /// <summary>
         /// A vendor's system asks for a quote action through the remoting host: a quote it gets by
         /// ID is loaded without the UI and handed back closed. The other actions' handlers (copy,
-        /// reopen, proposal, won/lost...) and CreateNewQuote's are in no part.
+        /// reopen, proposal, won/lost...) are in no part.
         /// </summary>
         private bool VendorHost_QuoteAction(QuoteInputData qid, QuoteActions action, bool SuppressUI)
         {
@@ -145,6 +147,8 @@ namespace WeltaRia.ClientApplication
             {
                 VendorRemoteHost.QuoteAction -= VendorHost_QuoteAction;
                 VendorRemoteHost.ShutdownApplication -= VendorHost_ShutdownApplication;
+                VendorRemoteHost.CreateNewQuote -= VendorHost_CreateNewQuote;
+                VendorRemoteHost.EditQuote -= VendorHost_EditQuote;
                 m_oVendorHost.Dispose();
             }
         }

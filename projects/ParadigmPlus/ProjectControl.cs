@@ -9,7 +9,7 @@ namespace WeltaRia.ClientApplication
 {
     /// <summary>
     /// Form1's project tree: a node for each project and under it the quotes Form1 hands it, with
-    /// their child quotes once loaded. Its menu runs Form1's quote callbacks on the selected quote,
+    /// their child quotes once loaded; a quote's node opens it. Its menu runs Form1's quote callbacks on the selected quote,
     /// and a project renamed in it is renamed in Form1's open quotes of that project.
     /// </summary>
     public class ProjectControl : TreeView
@@ -29,6 +29,8 @@ namespace WeltaRia.ClientApplication
             ContextMenuStrip.Opening += (sender, e) => e.Cancel = SelectedNode == null;
             BeforeLabelEdit += (sender, e) => e.CancelEdit = e.Node.Parent != null;
             AfterLabelEdit += ProjectControl_AfterLabelEdit;
+            // A quote's node opens the quote in Form1's quote tabs.
+            NodeMouseDoubleClick += (sender, e) => { if (e.Node.Tag is Guid) MainForm.Current_OpenQuote((Guid)e.Node.Tag, false, null, true, true, false, false, false, string.Empty, false); };
         }
 
         private Form1 MainForm

@@ -25,6 +25,16 @@ namespace WeltaRia.ClientApplication
             SelectedTab = oMasterControl;
         }
 
+        /// <summary>Adds a page for the quote, opened in the window, and brings it to the front on the given tab.</summary>
+        public void AddQuote(clsQuotation Quote, string Tab)
+        {
+            MasterControl oMasterControl = new MasterControl(Quote);
+            MasterControls[Quote.QuotationID] = oMasterControl;
+            TabPages.Add(oMasterControl);
+            UpdateQuoteTabName(Quote.QuotationID);
+            DisplayQuote(Quote.QuotationID, Tab);
+        }
+
         /// <summary>The page shows the quote's project and quote name.</summary>
         public void UpdateQuoteTabName(Guid QuoteID)
         {
@@ -33,9 +43,22 @@ namespace WeltaRia.ClientApplication
         }
     }
 
-    /// <summary>The page of one quote and the tab of it on screen.</summary>
+    /// <summary>The page of one quote, its lines listed, and the tab of it on screen.</summary>
     public class MasterControl : TabPage
     {
+        public MasterControl(clsQuotation Quote)
+        {
+            this.Quote = Quote;
+            ListView oLines = new ListView { Name = "Lines", Dock = DockStyle.Fill, View = View.Details, FullRowSelect = true };
+            oLines.Columns.Add("Line", 60);
+            oLines.Columns.Add("Description", 400);
+            oLines.Columns.Add("Quantity", 80);
+            oLines.Columns.Add("Price", 100);
+            foreach (clsLineItemMaster oLIM in Quote.LineItemMasters)
+                oLines.Items.Add(new ListViewItem(new[] { oLIM.Number.ToString(), oLIM.Description, oLIM.Quantity.ToString(), oLIM.Price.ToString("N2") }) { Tag = oLIM.LineItemMasterID });
+            Controls.Add(oLines);
+        }
+
         public clsQuotation Quote { get; set; }
         public string CurrentDisplayedTab { get; set; }
     }

@@ -203,5 +203,46 @@ namespace ParadigmPlus.Tests
             });
             oServer.Verify(s => s.SetBraberenviewDefaultFlag(7, BraberenViewTypes.ProjectGrid, true), Times.Once());
         }
+    
+        [Fact]
+        public void AQuoteOpensFromTheProjectTreeWithItsLines()
+        {
+            clsQuotation oQuote = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuotationName = "Windows", Status = QuoteStatus.Open };
+            oQuote.AddLineItemMaster(new clsLineItemMaster(1) { Description = "Picture window", Quantity = 2 });
+            Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oQuote, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
+            ProjectControl oTree = (ProjectControl)m_oForm.Controls["projectControl1"];
+            oTree.AddRecentQuotes(new System.Collections.ArrayList { oQuote.QuotationID });
+
+            // A double-click on the quote's node.
+            typeof(TreeView).GetMethod("OnNodeMouseDoubleClick", BindingFlags.NonPublic | BindingFlags.Instance)
+                .Invoke(oTree, new object[] { new TreeNodeMouseClickEventArgs(oTree.Nodes["Lake house"].Nodes[0], MouseButtons.Left, 2, 0, 0) });
+            TabPage oPage = ((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).SelectedTab;
+            Assert.Equal("Lake house - Windows", oPage.Text);
+            ListViewItem oLine = ((ListView)oPage.Controls["Lines"]).Items.Cast<ListViewItem>().Single();
+            Assert.Equal(new[] { "1", "Picture window", "2" }, oLine.SubItems.Cast<ListViewItem.ListViewSubItem>().Take(3).Select(i => i.Text));
+            // Now open, so its XML shows.
+            InDialog<FormViewMessage>(() => m_oForm.OnViewQuoteXML(oQuote.QuotationID), oDialog => Assert.Contains("Picture window", oDialog.Controls[0].Text));
+        }
+
+        [Fact]
+        public void ANewQuoteIsNamedSavedShownInTheTreeAndOpened()
+        {
+            Guid gQuoteID = Guid.Empty;
+            InDialog<FormNewQuote>(() => gQuoteID = m_oForm.CreateNewQuote(), oDialog =>
+            {
+                oDialog.Controls["ProjectName"].Text = "Barn";
+                oDialog.Controls["QuoteName"].Text = "Doors";
+                oDialog.DialogResult = DialogResult.OK;
+            });
+            QuoteLimitedInfo oInfo = m_oAppObject.LocalDataAccess.GetQuoteLimitedInfo(gQuoteID, false);
+            Assert.Equal("Doors", oInfo.QuoteName);
+            Assert.Equal(QuoteStatus.Open, oInfo.Status);
+            Assert.Equal(gQuoteID, ((ProjectControl)m_oForm.Controls["projectControl1"]).Nodes["Barn"].Nodes[0].Tag);
+            Assert.Equal("Barn - Doors", ((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).SelectedTab.Text);
+
+            // Cancelled, the form makes no quote.
+            InDialog<FormNewQuote>(() => gQuoteID = m_oForm.CreateNewQuote(), oDialog => { });
+            Assert.Equal(Guid.Empty, gQuoteID);
+        }
     }
 }

@@ -1,0 +1,111 @@
+using System;
+using System.Collections;
+using System.Windows.Forms;
+using TormeVex.Quotation;
+using WeltaRia.ProgrammingPoints;
+
+namespace WeltaRia.ClientApplication
+{
+    /// <summary>
+    /// Form1's open and new quote (in no part; written from their callers in 071's copy and
+    /// alternate, the project tree and the vendor's remoting host).
+    /// </summary>
+    public partial class Form1
+    {
+        /// <summary>A quote opens on screen unless a vendor's system is running a function on the client.</summary>
+        private bool CanOpenQuote()
+        {
+            return !AppObject.RunningRemoteVendorFunction;
+        }
+
+        /// <summary>
+        /// Opens the quote from the local database into the quote tabs, on the given tab; a quote
+        /// already open is brought to the front. The load locks the quote when CheckLocking is set
+        /// (a quote locked by another user is refused, the load saying by whom). The sixth,
+        /// eighth, ninth and tenth arguments (false; true from the alternate, false from the copy;
+        /// an empty text; false) are not read: nothing in the parts shows what they choose.
+        /// </summary>
+        public bool Current_OpenQuote(Guid QuoteID, bool ReadOnly, string StartTab, bool CheckLocking, bool UseThread,
+            bool bUnread6, bool SkipOpenQuoteCheck, bool bUnread8, string sUnread9, bool bUnread10)
+        {
+            if (m_oCQ.ContainsKey(QuoteID))
+            {
+                m_oQuoteControl.DisplayQuote(QuoteID, StartTab);
+                return true;
+            }
+            if (!SkipOpenQuoteCheck && !CanOpenQuote())
+                return false;
+            clsQuotation oQuote = new clsQuotation(new PersonalInfoTag { gUserID = AppObject.User.UserID, gMachineID = AppObject.User.MachineID });
+            if (!oSQO.LoadQuote(QuoteID, ref oQuote, CheckLocking, UseThread, AppObject.AppConfig.ApplicationName, true))
+                return false;
+            if (ReadOnly)
+                oQuote.ReadOnly = true;
+            m_oCQ[QuoteID] = new CurrentQuote { oCurrentOpenQuote = oQuote };
+            m_oQuoteControl.AddQuote(oQuote, StartTab);
+            return true;
+        }
+
+        /// <summary>
+        /// The new-quote form names the new quote's project and quote (ProjectName and QuoteName
+        /// first); false when the user cancels it. FormStartTime and FormEndTime are when the form
+        /// was open; it offers no PK or component master choice, so UseLatestPK and
+        /// UseExactComponentMasters are false. OldQuote, the copy's source, and the last argument
+        /// are not read.
+        /// </summary>
+        private bool Current_RunNewQuoteWorkflow(string ProjectName, string QuoteName, ref clsQuotation NewQuote, clsQuotation OldQuote,
+            out DateTime FormStartTime, out DateTime FormEndTime, out bool UseLatestPK, out bool UseExactComponentMasters, bool bUnread9)
+        {
+            UseLatestPK = false;
+            UseExactComponentMasters = false;
+            using (FormNewQuote oForm = new FormNewQuote(Icon, ProjectName, QuoteName))
+            {
+                FormStartTime = DateTime.Now;
+                DialogResult eResult = oForm.ShowDialog(this);
+                FormEndTime = DateTime.Now;
+                if (eResult != DialogResult.OK)
+                    return false;
+                NewQuote.ProjectName = oForm.ProjectName;
+                NewQuote.QuotationName = oForm.QuoteName;
+            }
+            return true;
+        }
+
+        /// <summary>
+        /// A new, empty quote of the user: the new-quote form names it, the programming points'
+        /// save hooks run around its save to the local database, and it joins the project tree and
+        /// opens. Guid.Empty when the form is cancelled or the quote can't open.
+        /// </summary>
+        public Guid CreateNewQuote()
+        {
+            if (!CanOpenQuote())
+                return Guid.Empty;
+            clsQuotation oNewQuote = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.Open };
+            oNewQuote.PIT = new PersonalInfoTag { gUserID = AppObject.User.UserID, gMachineID = AppObject.User.MachineID };
+            DateTime dtFormStart, dtFormEnd;
+            bool bUseLatestPK, bUseExactComponentMasters;
+            if (!Current_RunNewQuoteWorkflow(string.Empty, AppObject.AppConfig.DefaultQuoteName, ref oNewQuote, null,
+                out dtFormStart, out dtFormEnd, out bUseLatestPK, out bUseExactComponentMasters, false))
+                return Guid.Empty;
+            SaveQuoteInfo oSaveQuoteInfo = new SaveQuoteInfo(AppObject, oNewQuote, false);
+            m_oProgrammingPoints.BeforeQuoteSaveEvent(oSaveQuoteInfo);
+            oSQO.SaveQuote(oNewQuote, true, true);
+            projectControl1.AddRecentQuotes(new ArrayList { oNewQuote.QuotationID });
+            if (!Current_OpenQuote(oNewQuote.QuotationID, false, null, true, true, false, true, false, string.Empty, false))
+                return Guid.Empty;
+            m_oProgrammingPoints.AfterQuoteSaveEvent(oSaveQuoteInfo);
+            return oNewQuote.QuotationID;
+        }
+
+        /// <summary>A vendor's system asks for a new quote (the host's CreateQuote); it is made on the window's thread.</summary>
+        private void VendorHost_CreateNewQuote(QuoteInputData InputData)
+        {
+            BeginInvoke(new Func<Guid>(CreateNewQuote));
+        }
+
+        /// <summary>A vendor's system asks to edit a quote (the host's EditQuote): it opens on screen.</summary>
+        private bool VendorHost_EditQuote(QuoteInputData InputData)
+        {
+            return (bool)Invoke(new Func<bool>(() => Current_OpenQuote(InputData.QuoteID, false, null, true, true, false, false, false, string.Empty, false)));
+        }
+    }
+}
