@@ -142,6 +142,12 @@ namespace ParadigmPlus.Tests
                 Assert.False(oVendor.HasException);
                 Assert.Contains("Lake house", oListener.OutputData);
                 oVendor.QuoteClosed -= oListener.Closed;
+                // Asked to edit it, Form1 opens it on screen (the call waits for the window's thread).
+                System.Threading.Tasks.Task<bool> oEdit = System.Threading.Tasks.Task.Run(() => oVendor.RunFunction("<QuoteInputData Action=\"EditQuote\" QuoteID=\"" + oQuote.QuotationID + "\" />", out string sEditOutput));
+                while (!oEdit.IsCompleted)
+                    Application.DoEvents();
+                Assert.True(oEdit.Result);
+                Assert.Equal("Lake house - ", ((QuoteControl)oForm.Controls["m_oQuoteControl"]).SelectedTab.Text);
                 File.Delete(Path.Combine(ProgramFolder, oQuote.QuotationID.ToString()));
 
                 oAppObject.NetworkIsAvailable = false;
