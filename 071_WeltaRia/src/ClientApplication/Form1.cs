@@ -256,7 +256,7 @@ namespace WeltaRia.ClientApplication
 
                 // Attributes are treated as changed only when vendor-independent pricing changes
                 // are always allowed.
-                var changedAttributes = AppObject.AppConfig.AllowVendorIndependentPricingChanges == AllowVendorIndependentPricingChanges.Always_Allowed;
+                var changedAttributes = AppObject.AppConfig.AllowVendorIndependentPricingChanges == AllowVendorIndependentPricingChanges.Always;
                 newQuote.ResetLIMFieldsForCopy(removeSpecialOrderApproval, AppObject.AppConfig.PKSetsSpecialOrderPrice, changedAttributes, removeBOM);
                 UpdateQuotePricing(newQuote);
                 // The header is refreshed again only when header XML exists.
