@@ -41,7 +41,7 @@ namespace WeltaRia.ClientApplication
             if (ReadOnly)
                 oQuote.ReadOnly = true;
             m_oCQ[QuoteID] = new CurrentQuote { oCurrentOpenQuote = oQuote };
-            m_oQuoteControl.AddQuote(oQuote, StartTab);
+            m_oQuoteControl.AddQuote(oQuote, AppObject, m_oProgrammingPoints.GetCustomUIFrameworkInstance(), StartTab);
             return true;
         }
 

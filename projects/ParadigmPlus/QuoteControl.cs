@@ -1,7 +1,12 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Windows.Forms;
 using TormeVex.Quotation;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.BraberenQuoteControls.CustomUI;
+using ZALDETIA.CustomUIFramework;
+using ZALDETIA.CustomUIFramework.Regions;
 
 namespace WeltaRia.ClientApplication
 {
@@ -25,10 +30,13 @@ namespace WeltaRia.ClientApplication
             SelectedTab = oMasterControl;
         }
 
-        /// <summary>Adds a page for the quote, opened in the window, and brings it to the front on the given tab.</summary>
-        public void AddQuote(clsQuotation Quote, string Tab)
+        /// <summary>
+        /// Adds a page for the quote, opened in the window, with the customer's custom UI (null for
+        /// none), and brings it to the front on the given tab.
+        /// </summary>
+        public void AddQuote(clsQuotation Quote, clsApplicationObject AppObject, ABootstrapper CustomUI, string Tab)
         {
-            MasterControl oMasterControl = new MasterControl(Quote);
+            MasterControl oMasterControl = new MasterControl(Quote, AppObject, CustomUI);
             MasterControls[Quote.QuotationID] = oMasterControl;
             TabPages.Add(oMasterControl);
             UpdateQuoteTabName(Quote.QuotationID);
@@ -43,23 +51,58 @@ namespace WeltaRia.ClientApplication
         }
     }
 
-    /// <summary>The page of one quote, its lines listed, and the tab of it on screen.</summary>
+    /// <summary>
+    /// The page of one quote, its lines listed, and the tab of it on screen. The customer's custom
+    /// UI puts its toolstrip (region MasterControlQuoteToolstrip) above the lines and acts on the
+    /// lines selected: the page tells it each selection, and turns it off when none is.
+    /// </summary>
     public class MasterControl : TabPage
     {
-        public MasterControl(clsQuotation Quote)
+        private readonly clsApplicationObject AppObject;
+        private readonly ListView m_oLines = new ListView { Name = "Lines", Dock = DockStyle.Fill, View = View.Details, FullRowSelect = true, HideSelection = false };
+        private readonly IRegionWrapper m_oToolstripRegion;
+
+        public MasterControl(clsQuotation Quote, clsApplicationObject AppObject, ABootstrapper CustomUI)
         {
             this.Quote = Quote;
-            ListView oLines = new ListView { Name = "Lines", Dock = DockStyle.Fill, View = View.Details, FullRowSelect = true };
-            oLines.Columns.Add("Line", 60);
-            oLines.Columns.Add("Description", 400);
-            oLines.Columns.Add("Quantity", 80);
-            oLines.Columns.Add("Price", 100);
+            this.AppObject = AppObject;
+            m_oLines.Columns.Add("Line", 60);
+            m_oLines.Columns.Add("Description", 400);
+            m_oLines.Columns.Add("Quantity", 80);
+            m_oLines.Columns.Add("Price", 100);
             foreach (clsLineItemMaster oLIM in Quote.LineItemMasters)
-                oLines.Items.Add(new ListViewItem(new[] { oLIM.Number.ToString(), oLIM.Description, oLIM.Quantity.ToString(), oLIM.Price.ToString("N2") }) { Tag = oLIM.LineItemMasterID });
-            Controls.Add(oLines);
+                m_oLines.Items.Add(new ListViewItem(new[] { oLIM.Number.ToString(), oLIM.Description, oLIM.Quantity.ToString(), oLIM.Price.ToString("N2") }) { Tag = oLIM });
+            m_oLines.SelectedIndexChanged += Lines_SelectedIndexChanged;
+            Controls.Add(m_oLines);
+            if (CustomUI != null)
+            {
+                CustomToolStripParameters oParameters = new CustomToolStripParameters { AppObject = AppObject };
+                m_oToolstripRegion = CustomUI.LoadCustomRegion(this, "MasterControlQuoteToolstrip", oParameters);
+                if (oParameters.CustomToolstrip != null)
+                {
+                    oParameters.CustomToolstrip.Dock = DockStyle.Top;
+                    Controls.Add(oParameters.CustomToolstrip);
+                    m_oToolstripRegion.RegionEventAggregator.GetEvent<DisableCustomToolstripEvent>().Publish(null);
+                }
+            }
         }
 
         public clsQuotation Quote { get; set; }
         public string CurrentDisplayedTab { get; set; }
+
+        private void Lines_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            if (m_oToolstripRegion == null)
+                return;
+            List<clsLineItemMaster> oSelected = m_oLines.SelectedItems.Cast<ListViewItem>().Select(i => (clsLineItemMaster)i.Tag).ToList();
+            if (oSelected.Count == 0)
+            {
+                m_oToolstripRegion.RegionEventAggregator.GetEvent<DisableCustomToolstripEvent>().Publish(null);
+                return;
+            }
+            m_oToolstripRegion.RegionEventAggregator.GetEvent<CustomToolstripEvent>().Publish(new CustomToolstripEventParameters { Quote = Quote, SelectedLIMs = oSelected });
+            m_oToolstripRegion.RegionEventAggregator.GetEvent<UpdateCustomToolstripButtonsEvent>().Publish(
+                new UpdateCustomToolstripButtonsEventParameters { Quote = Quote, SelectedLIMs = oSelected, AppObject = AppObject });
+        }
     }
 }

@@ -220,6 +220,11 @@ namespace ParadigmPlus.Tests
             Assert.Equal("Lake house - Windows", oPage.Text);
             ListViewItem oLine = ((ListView)oPage.Controls["Lines"]).Items.Cast<ListViewItem>().Single();
             Assert.Equal(new[] { "1", "Picture window", "2" }, oLine.SubItems.Cast<ListViewItem.ListViewSubItem>().Take(3).Select(i => i.Text));
+            // The custom UI's toolstrip (078's CAD button) acts on the selected lines.
+            ToolStripItem oCAD = oPage.Controls.OfType<ToolStrip>().Single().Items["CAD"];
+            Assert.False(oCAD.Enabled);
+            oLine.Selected = true;
+            Assert.True(oCAD.Enabled);
             // Now open, so its XML shows.
             InDialog<FormViewMessage>(() => m_oForm.OnViewQuoteXML(oQuote.QuotationID), oDialog => Assert.Contains("Picture window", oDialog.Controls[0].Text));
         }
