@@ -21,11 +21,12 @@ namespace WeltaRia.ClientApplication
         /// <summary>
         /// Opens the quote from the local database into the quote tabs, on the given tab; a quote
         /// already open is brought to the front. The load locks the quote when CheckLocking is set
-        /// (a quote locked by another user is refused, the load saying by whom). The sixth,
-        /// eighth, ninth and tenth arguments (false; true from the alternate, false from the copy;
-        /// an empty text; false) are not read: nothing in the parts shows what they choose.
+        /// (a quote locked by another user is refused, the load saying by whom). The second,
+        /// sixth, eighth, ninth and tenth arguments (false; false; true from the alternate, false
+        /// from the copy; an empty text; false) are not read: nothing in the parts shows what they
+        /// choose.
         /// </summary>
-        public bool Current_OpenQuote(Guid QuoteID, bool ReadOnly, string StartTab, bool CheckLocking, bool UseThread,
+        public bool Current_OpenQuote(Guid QuoteID, bool bUnread2, string StartTab, bool CheckLocking, bool UseThread,
             bool bUnread6, bool SkipOpenQuoteCheck, bool bUnread8, string sUnread9, bool bUnread10)
         {
             if (m_oCQ.ContainsKey(QuoteID))
@@ -38,8 +39,6 @@ namespace WeltaRia.ClientApplication
             clsQuotation oQuote = new clsQuotation(new PersonalInfoTag { gUserID = AppObject.User.UserID, gMachineID = AppObject.User.MachineID });
             if (!oSQO.LoadQuote(QuoteID, ref oQuote, CheckLocking, UseThread, AppObject.AppConfig.ApplicationName, true))
                 return false;
-            if (ReadOnly)
-                oQuote.ReadOnly = true;
             m_oCQ[QuoteID] = new CurrentQuote { oCurrentOpenQuote = oQuote };
             m_oQuoteControl.AddQuote(oQuote, AppObject, m_oProgrammingPoints.GetCustomUIFrameworkInstance(), StartTab);
             return true;
