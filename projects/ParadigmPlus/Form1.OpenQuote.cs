@@ -21,7 +21,9 @@ namespace WeltaRia.ClientApplication
         /// <summary>
         /// Opens the quote from the local database into the quote tabs, on the given tab; a quote
         /// already open is brought to the front. The load locks the quote when CheckLocking is set
-        /// (a quote locked by another user is refused, the load saying by whom). The second,
+        /// (a quote locked by another user is refused, the load saying by whom); the programming
+        /// points' BeforeQuoteOpen may refuse the loaded quote (then it is unlocked), and after
+        /// AfterQuoteOpen the page is redisplayed when they ask for it (RefreshQuote). The second,
         /// sixth, eighth, ninth and tenth arguments (false; false; true from the alternate, false
         /// from the copy; an empty text; false) are not read: nothing in the parts shows what they
         /// choose.
@@ -39,8 +41,16 @@ namespace WeltaRia.ClientApplication
             clsQuotation oQuote = new clsQuotation(new PersonalInfoTag { gUserID = AppObject.User.UserID, gMachineID = AppObject.User.MachineID });
             if (!oSQO.LoadQuote(QuoteID, ref oQuote, CheckLocking, UseThread, AppObject.AppConfig.ApplicationName, true))
                 return false;
+            if (!m_oProgrammingPoints.BeforeQuoteOpen(oQuote, AppObject))
+            {
+                if (CheckLocking)
+                    AppObject.DataAccess.UnlockQuote(QuoteID, AppObject.DataAccess.UserID);
+                return false;
+            }
             m_oCQ[QuoteID] = new CurrentQuote { oCurrentOpenQuote = oQuote };
             m_oQuoteControl.AddQuote(oQuote, AppObject, m_oProgrammingPoints.GetCustomUIFrameworkInstance(), StartTab);
+            m_oProgrammingPoints.AfterQuoteOpen(oQuote, AppObject);
+            RefreshQuoteAfterProgrammingPoints();
             return true;
         }
 

@@ -217,7 +217,8 @@ namespace ParadigmPlus.Tests
             typeof(TreeView).GetMethod("OnNodeMouseDoubleClick", BindingFlags.NonPublic | BindingFlags.Instance)
                 .Invoke(oTree, new object[] { new TreeNodeMouseClickEventArgs(oTree.Nodes["Lake house"].Nodes[0], MouseButtons.Left, 2, 0, 0) });
             TabPage oPage = ((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).SelectedTab;
-            Assert.Equal("Lake house - Windows", oPage.Text);
+            // Redisplayed after the programming points' AfterQuoteOpen renamed it.
+            Assert.Equal("Lake house - Windows (opened)", oPage.Text);
             ListViewItem oLine = ((ListView)oPage.Controls["Lines"]).Items.Cast<ListViewItem>().Single();
             Assert.Equal(new[] { "1", "Picture window", "2" }, oLine.SubItems.Cast<ListViewItem.ListViewSubItem>().Take(3).Select(i => i.Text));
             // The custom UI's toolstrip (078's CAD button) acts on the selected lines.
@@ -227,6 +228,12 @@ namespace ParadigmPlus.Tests
             Assert.True(oCAD.Enabled);
             // Now open, so its XML shows.
             InDialog<FormViewMessage>(() => m_oForm.OnViewQuoteXML(oQuote.QuotationID), oDialog => Assert.Contains("Picture window", oDialog.Controls[0].Text));
+
+            // The programming points' BeforeQuoteOpen refuses a quote.
+            clsQuotation oRefused = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuotationName = "Refused", Status = QuoteStatus.Open };
+            Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oRefused, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
+            Assert.False(m_oForm.Current_OpenQuote(oRefused.QuotationID, false, null, true, true, false, false, false, string.Empty, false));
+            Assert.Equal(oPage, ((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).SelectedTab);
         }
 
         [Fact]
@@ -243,7 +250,7 @@ namespace ParadigmPlus.Tests
             Assert.Equal("Doors", oInfo.QuoteName);
             Assert.Equal(QuoteStatus.Open, oInfo.Status);
             Assert.Equal(gQuoteID, ((ProjectControl)m_oForm.Controls["projectControl1"]).Nodes["Barn"].Nodes[0].Tag);
-            Assert.Equal("Barn - Doors", ((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).SelectedTab.Text);
+            Assert.Equal("Barn - Doors (opened)", ((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).SelectedTab.Text);
 
             // Cancelled, the form makes no quote.
             InDialog<FormNewQuote>(() => gQuoteID = m_oForm.CreateNewQuote(), oDialog => { });

@@ -147,7 +147,7 @@ namespace ParadigmPlus.Tests
                 while (!oEdit.IsCompleted)
                     Application.DoEvents();
                 Assert.True(oEdit.Result);
-                Assert.Equal("Lake house - ", ((QuoteControl)oForm.Controls["m_oQuoteControl"]).SelectedTab.Text);
+                Assert.Equal("Lake house -  (opened)", ((QuoteControl)oForm.Controls["m_oQuoteControl"]).SelectedTab.Text);
                 File.Delete(Path.Combine(ProgramFolder, oQuote.QuotationID.ToString()));
 
                 oAppObject.NetworkIsAvailable = false;
@@ -223,6 +223,19 @@ namespace ParadigmPlus.Tests
         public override void AfterCustomMenuOptionClickEvent(AfterCustomMenuOptionClickEventInfo parameters)
         {
             parameters.IDsOfQuotesCreated.Add(CreatedQuote);
+        }
+
+        /// <summary>A quote named Refused is not opened; an opened one gets its name shown again.</summary>
+        public override bool BeforeQuoteOpen(clsQuotation oQuote, clsApplicationObject oAppObject)
+        {
+            return oQuote.QuotationName != "Refused";
+        }
+
+        public override bool AfterQuoteOpen(clsQuotation oQuote, clsApplicationObject oAppObject)
+        {
+            oQuote.QuotationName += " (opened)";
+            RefreshQuote = true;
+            return true;
         }
 
         public override void BeforeLaunchBraberen(BeforeLaunchBraberenInfo launchInfo)
