@@ -77,6 +77,8 @@ namespace ZALDETIA.SchedulerNET
                 return control;
             });
             AddScreen("Shipping", "Drop ETA", () => { DropETAControl control = new DropETAControl(); control.Initialize(m_oAppObject, m_oDataAccess, Icon); return control; });
+            AddScreen("Setup", "Rework Codes", () => { FormAddEditReworkCodes form = new FormAddEditReworkCodes(); form.Initialize(m_oDataAccess, ReworkCodeSelectEditControl.ReworkCodeEditMode.Edit); return form; });
+            AddScreen("Setup", "Back Order Reasons", () => { FormAddEditBackOrderReasons form = new FormAddEditBackOrderReasons(); form.Initialize(m_oDataAccess, BackOrderReasonSelectEditControl.BackOrderReasonEditMode.Edit); return form; });
             AddScreen("Reports", "Status Report", () => new FormStatusReport(m_oDataAccess, m_oAppObject.User));
             // As the inventory manager's menu (226) shows it: only when configured and for a user with the right.
             if (m_oConfig.TrackPointMassMaintenance && BaseDataAccess.GetUserSecurity(m_oAppObject.User, "MPTrackPointMassMaintenance"))

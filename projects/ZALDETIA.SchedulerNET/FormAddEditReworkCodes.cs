@@ -1,66 +1,111 @@
-using System.Collections;
-using System.Data;
 using System.Windows.Forms;
 
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// The rework code and back-order reason dialogs the rework scan opens to pick one (no part
-    /// holds them): the list the data access holds, OK with one chosen. Editing the codes and
-    /// reasons (082's select-edit controls, left out) waits.
+    /// The rework code and back-order reason dialogs (no part holds them) around 082's
+    /// select-edit controls: opened by the rework scan and the back-order reason control to pick
+    /// one (Select, OK with one chosen), and from the scheduler's Setup menu to edit the codes or
+    /// reasons and their groups (Edit, OK saves them through the control's CommitChanges).
     /// </summary>
-    public class FormSelectListEntry : Form
+    public abstract class FormSelectEditDialog : Form
     {
-        protected readonly ListBox lstEntries = new ListBox { Dock = DockStyle.Fill };
-        private readonly Button btnOK = new Button { Text = "OK", DialogResult = DialogResult.OK, Dock = DockStyle.Bottom };
+        private readonly Button btnOK = new Button { Text = "OK", DialogResult = DialogResult.OK };
+        private bool m_bEdit;
 
-        public FormSelectListEntry()
+        protected void Host(Control Editor, string Title, bool Edit)
         {
-            Controls.Add(lstEntries);
-            Controls.Add(btnOK);
-            AcceptButton = btnOK;
+            m_bEdit = Edit;
+            Text = Title;
+            Size = new System.Drawing.Size(700, 500);
             StartPosition = FormStartPosition.CenterParent;
-            lstEntries.DoubleClick += (sender, e) => { if (lstEntries.SelectedItem != null) DialogResult = DialogResult.OK; };
+            Button cancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel };
+            FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, Height = 34 };
+            buttons.Controls.AddRange(new Control[] { cancel, btnOK });
+            Editor.Dock = DockStyle.Fill;
+            Controls.Add(Editor);
+            Controls.Add(buttons);
+            AcceptButton = btnOK;
+            CancelButton = cancel;
+            btnOK.Click += (sender, e) => { if (m_bEdit) Commit(); };
         }
 
-        protected void Fill(IEnumerable Entries)
+        /// <summary>Runs the editor's Initialize. Mono's DataGridView sizes a bound grid's columns to
+        /// all cells while it binds, over the new-row placeholder that has none yet, and fails; the
+        /// grids' sizing is set back once they are bound.</summary>
+        protected static void Bind(Control Editor, System.Action Initialize)
         {
-            lstEntries.Items.Clear();
-            foreach (object entry in Entries)
-                lstEntries.Items.Add(entry);
+            var grids = new System.Collections.Generic.Dictionary<DataGridView, DataGridViewAutoSizeColumnsMode>();
+            Walk(Editor, grids);
+            foreach (DataGridView grid in grids.Keys)
+                grid.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None;
+            Initialize();
+            foreach (var grid in grids)
+                grid.Key.AutoSizeColumnsMode = grid.Value;
         }
 
-        /// <summary>Shows the list; OK only with an entry chosen.</summary>
+        private static void Walk(Control Parent, System.Collections.Generic.Dictionary<DataGridView, DataGridViewAutoSizeColumnsMode> Grids)
+        {
+            foreach (Control child in Parent.Controls)
+            {
+                if (child is DataGridView)
+                    Grids[(DataGridView)child] = ((DataGridView)child).AutoSizeColumnsMode;
+                Walk(child, Grids);
+            }
+        }
+
+        protected abstract void Commit();
+
+        protected abstract bool HasSelection { get; }
+
+        /// <summary>Shows the dialog; OK only with an entry chosen.</summary>
         public DialogResult ShowSelectDialog()
         {
-            return ShowDialog() == DialogResult.OK && lstEntries.SelectedItem != null ? DialogResult.OK : DialogResult.Cancel;
+            return ShowDialog() == DialogResult.OK && HasSelection ? DialogResult.OK : DialogResult.Cancel;
         }
     }
 
-    public class FormAddEditReworkCodes : FormSelectListEntry
+    public class FormAddEditReworkCodes : FormSelectEditDialog
     {
+        private readonly ReworkCodeSelectEditControl ctlCodes = new ReworkCodeSelectEditControl();
+
         public void Initialize(BaseDataAccess DataAccess)
         {
-            Text = "Rework codes";
-            Fill(DataAccess.GetAllReworkCodes());
+            Initialize(DataAccess, ReworkCodeSelectEditControl.ReworkCodeEditMode.Select);
         }
 
-        public ReworkCode SelectedReworkCode { get { return lstEntries.SelectedItem as ReworkCode; } }
+        public void Initialize(BaseDataAccess DataAccess, ReworkCodeSelectEditControl.ReworkCodeEditMode Mode)
+        {
+            Host(ctlCodes, "Rework codes", Mode == ReworkCodeSelectEditControl.ReworkCodeEditMode.Edit);
+            Bind(ctlCodes, () => ctlCodes.Initialize(DataAccess, Mode));
+        }
+
+        public ReworkCode SelectedReworkCode { get { return ctlCodes.SelectedCode; } }
+
+        protected override bool HasSelection { get { return SelectedReworkCode != null; } }
+
+        protected override void Commit() { ctlCodes.CommitChanges(); }
     }
 
-    public class FormAddEditBackOrderReasons : FormSelectListEntry
+    public class FormAddEditBackOrderReasons : FormSelectEditDialog
     {
+        private readonly BackOrderReasonSelectEditControl ctlReasons = new BackOrderReasonSelectEditControl();
+
         public void Initialize(BaseDataAccess DataAccess)
         {
-            Text = "Back order reasons";
-            ArrayList reasons = new ArrayList();
-            DataTable table = DataAccess.LoadAllBackOrderReasons().Tables["BackOrderReasons"];
-            if (table != null)
-                foreach (DataRow row in table.Rows)
-                    reasons.Add(new BackOrderReason { BackOrderReasonID = System.Convert.ToInt32(row["BackOrderReasonID"]), Reason = System.Convert.ToString(row["Reason"]) });
-            Fill(reasons);
+            Initialize(DataAccess, BackOrderReasonSelectEditControl.BackOrderReasonEditMode.Select);
         }
 
-        public BackOrderReason SelectedBackOrderReason { get { return lstEntries.SelectedItem as BackOrderReason; } }
+        public void Initialize(BaseDataAccess DataAccess, BackOrderReasonSelectEditControl.BackOrderReasonEditMode Mode)
+        {
+            Host(ctlReasons, "Back order reasons", Mode == BackOrderReasonSelectEditControl.BackOrderReasonEditMode.Edit);
+            Bind(ctlReasons, () => ctlReasons.Initialize(DataAccess, Mode));
+        }
+
+        public BackOrderReason SelectedBackOrderReason { get { return ctlReasons.SelectedReason; } }
+
+        protected override bool HasSelection { get { return SelectedBackOrderReason != null; } }
+
+        protected override void Commit() { ctlReasons.CommitChanges(); }
     }
 }

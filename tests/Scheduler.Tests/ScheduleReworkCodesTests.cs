@@ -1,0 +1,87 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using System.Windows.Forms;
+using Xunit;
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    /// <summary>The rework code editor's calls: the codes, groups and memberships a test gives; the saves kept, a new row answered with the next key.</summary>
+    public partial class ScreenData
+    {
+        public List<string> Saves = new List<string>();
+        private int m_iNextKey = 40;
+
+        /// <summary>A table as the database gives it with its keys: the first column the identity key.</summary>
+        private static DataSet Set(string name, params string[] intColumns)
+        {
+            DataTable table = new DataTable(name);
+            foreach (string column in intColumns)
+                table.Columns.Add(column, typeof(int));
+            table.Columns[0].AutoIncrement = true;
+            table.PrimaryKey = new[] { table.Columns[0] };
+            DataSet set = new DataSet();
+            set.Tables.Add(table);
+            return set;
+        }
+
+        public override DataSet LoadAllReworkCodes()
+        {
+            DataSet codes = Set("ReworkCodes", "ReworkID");
+            codes.Tables[0].Columns.Add("Name");
+            codes.Tables[0].Columns.Add("Description");
+            codes.Tables[0].Rows.Add(4, "R1", "Scratch");
+            codes.AcceptChanges();
+            return codes;
+        }
+
+        public override DataSet LoadReworkCodeGroups()
+        {
+            DataSet groups = Set("ReworkCodeGroups", "ReworkCodeGroupID");
+            groups.Tables[0].Columns.Add("GroupName");
+            groups.Tables[0].Columns.Add("ParentGroupID", typeof(int));
+            groups.Tables[0].Rows.Add(2, "Glass", DBNull.Value);
+            groups.AcceptChanges();
+            return groups;
+        }
+
+        public override DataSet LoadReworkCodeGroupJoin()
+        {
+            DataSet join = Set("ReworkCodeGroupJoin", "ReworkCodeGroupJoinID", "ReworkCodeGroupID", "ReworkCodeID");
+            join.Tables[0].Rows.Add(1, 2, 4);
+            join.AcceptChanges();
+            return join;
+        }
+
+        protected override object SaveRow(string Procedure, params object[] Parameters)
+        {
+            Saves.Add(Procedure + " " + string.Join(" ", Parameters.Select(p => p == DBNull.Value ? "null" : p.ToString())));
+            return m_iNextKey++;
+        }
+    }
+
+    /// <summary>Setup's rework codes (082's ReworkCodeSelectEditControl in Edit mode).</summary>
+    public partial class ScreenTests
+    {
+        [Fact]
+        public void TheReworkCodeEditorSavesANewCodeInANewSubgroupUnderTheKeysTheDatabaseGives()
+        {
+            using (Form editor = (Form)m_oWindow.OpenScreen("Setup/Rework Codes"))
+            {
+                DataTable codes = (DataTable)Find<DataGridView>(editor, "dgvCodes").DataSource;
+                DataRow code = codes.Rows.Add(null, "R2", "Chipped");
+                DataTable groups = codes.DataSet.Tables["ReworkCodeGroups"];
+                DataRow group = groups.Rows.Add(null, "Tempered", 2);
+                codes.DataSet.Tables["ReworkCodeGroupJoin"].Rows.Add(null, group["ReworkCodeGroupID"], code["ReworkID"]);
+                Assert.True((int)code["ReworkID"] < 0 && (int)group["ReworkCodeGroupID"] < 0);
+
+                editor.AcceptButton.PerformClick();
+
+                Assert.Equal(new[] { "SaveReworkCode @ReworkID null @Name R2 @Description Chipped",
+                    "SaveReworkCodeGroup @ReworkCodeGroupID null @GroupName Tempered @ParentGroupID 2",
+                    "SaveReworkCodeToGroup @ReworkCodeGroupID 41 @ReworkCodeID 40" }, m_oData.Saves);
+            }
+        }
+    }
+}
