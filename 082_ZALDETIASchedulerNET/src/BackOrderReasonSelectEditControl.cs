@@ -110,7 +110,7 @@ namespace ZALDETIA.SchedulerNET {
         }
 
         public void CommitChanges() {
-            foreach (DataGridViewRow row in this.dgvReasons.Rows) {
+            foreach (DataGridViewRow row in new System.Collections.ArrayList(this.dgvReasons.Rows)) {
                 if (row.Cells["Reason"] != null) {
                     string reason = "";
                     if (row.Cells["Reason"].Value != null) {

@@ -137,7 +137,7 @@ namespace ZALDETIA.SchedulerNET
             // KEEP the order of operations. Codes are parents to CodeJoin, Groups are 
             // parents to Codes and CodeJoin. For now we will not delete any reason codes
             // or code groups here, only edits and additions will be saved here. 
-            foreach (DataGridViewRow dgrWalker in this.dgvCodes.Rows)
+            foreach (DataGridViewRow dgrWalker in new System.Collections.ArrayList(this.dgvCodes.Rows))
             {
                 // Walk all the code rows and delete any that have no name. 
                 // This will leave the database with Code entries that belong to 
