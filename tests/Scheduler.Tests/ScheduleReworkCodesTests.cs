@@ -85,3 +85,53 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
     }
 }
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    /// <summary>The back-order reason editor's calls: typed reasons, one group and no memberships yet.</summary>
+    public class ReasonData : ScreenData
+    {
+        private static DataSet Keyed(string name, params object[][] rows)
+        {
+            DataTable table = new DataTable(name);
+            foreach (object column in rows[0])
+                table.Columns.Add((string)column, (string)column == "Reason" || (string)column == "GroupName" ? typeof(string) : (string)column == "ForSkippedDelivery" ? typeof(bool) : typeof(int));
+            table.Columns[0].AutoIncrement = true;
+            table.PrimaryKey = new[] { table.Columns[0] };
+            foreach (object[] row in rows.Skip(1))
+                table.Rows.Add(row);
+            DataSet set = new DataSet();
+            set.Tables.Add(table);
+            set.AcceptChanges();
+            return set;
+        }
+
+        public override DataSet LoadAllBackOrderReasons() { return Keyed("BackOrderReasons", new object[] { "BackOrderReasonID", "Reason", "ForSkippedDelivery" }, new object[] { 1, "Parts late", false }); }
+
+        public override DataSet LoadBackOrderReasonGroups() { return Keyed("BackOrderReasonGroups", new object[] { "ID", "GroupName", "ParentGroupID" }, new object[] { 5, "Vendor", DBNull.Value }); }
+
+        public override DataSet LoadBackOrderReasonGroupJoin() { return Keyed("BackOrderReasonGroupJoin", new object[] { "JoinID", "BackOrderReasonGroupID", "BackOrderReasonID" }); }
+    }
+
+    public partial class ScreenTests
+    {
+        [Fact]
+        public void TheBackOrderReasonEditorSavesANewReasonIntoAGroupUnderItsNewKey()
+        {
+            ReasonData data = new ReasonData();
+            data.Initialize("", "", "", Guid.Empty, m_oData.SchedulerConfiguration, m_oData.User, "");
+            using (FormScheduler window = new FormScheduler(new ZALDETIA.ApplicationObject.clsApplicationObject { User = m_oData.User, AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() }, data, m_oData.SchedulerConfiguration))
+            using (Form editor = (Form)window.OpenScreen("Setup/Back Order Reasons"))
+            {
+                DataTable reasons = (DataTable)Find<DataGridView>(editor, "dgvReasons").DataSource;
+                DataRow reason = reasons.Rows.Add(null, "Glass on order", true);
+                reasons.DataSet.Tables["BackOrderReasonGroupJoin"].Rows.Add(null, 5, reason["BackOrderReasonID"]);
+
+                editor.AcceptButton.PerformClick();
+
+                Assert.Equal(new[] { "SaveBackOrderReason @BackOrderReasonID null @Reason Glass on order @ForSkippedDelivery True",
+                    "SaveBackOrderReasonToGroup @BackOrderReasonGroupID 5 @BackOrderReasonID 40" }, data.Saves);
+            }
+        }
+    }
+}
