@@ -498,6 +498,7 @@ namespace TormeVex
         Unspecified,
         WindowAndDoor,
         WindowOrDoor,
+        SunRoom,
     }
     
     public enum ConfiguratorPreferenceType

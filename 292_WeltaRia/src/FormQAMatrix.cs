@@ -169,7 +169,7 @@ namespace WeltaRia
             // added.
             listWSID.ListViewItemSorter = null;
 
-            ArrayList oWindowsets = oDA.GetWindowsetsInTreeOrder();
+            clsNameValueList oWindowsets = oDA.GetWindowsetsInTreeOrder();
 
             foreach (clsNameValue nv in oWindowsets)
             {

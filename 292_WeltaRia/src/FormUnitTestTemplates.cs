@@ -100,7 +100,7 @@ namespace WeltaRia
         {
             // Schema version 46 is the same threshold that gates loading serialized options in
             // GetSelectedOption.
-            using (FormAddEditUnitTestTemplate oDlg = new FormAddEditUnitTestTemplate(oOption, m_oAppObject, m_oDA.DBSchemaVersion >= 46, m_bAllBrandsAllowed, m_oToolsConfig))
+            using (FormAddEditUnitTestTemplate oDlg = new FormAddEditUnitTestTemplate(oOption, m_oAppObject, (int)m_oDA.DBSchemaVersion >= 46, m_bAllBrandsAllowed, m_oToolsConfig))
             {
                 oDlg.Icon = this.Icon;
                 if (oDlg.ShowDialog() == DialogResult.OK)
@@ -126,7 +126,7 @@ namespace WeltaRia
                 UnitTestOptions oOption = new UnitTestOptions();
 
                 //If applicable, load all the options from a serialized version.
-                if (m_oDA.DBSchemaVersion >= 46)
+                if ((int)m_oDA.DBSchemaVersion >= 46)
                 {
                     try
                     {

@@ -10,7 +10,7 @@ using TormeVex.AccessoryProductGroups;
 using TormeVex.AccessoryProtect;
 using TormeVex.Brands;
 using TormeVex.Catalog;
-using TormeVex.Client;
+using static TormeVex.Client;
 using TormeVex.ConfiguratorPart;
 using TormeVex.ConfiguratorRoutines;
 using TormeVex.EngineeredCustomer;

@@ -34,7 +34,7 @@ namespace WeltaRia
 
          lList.Add(BrandsHelper.GetDefaultBrand(paradigmPlusDBName));
 
-         lList.AddRange(BrandsHelper.GetBrands(mainPPConnectionString, true, BrandStatus.Active, true, null));
+         lList.AddRange(BrandsHelper.GetBrands(mainPPConnectionString, true, BrandStatus.Active, null, true, null));
 
          if (!allBrandsAllowed)
          {
@@ -80,7 +80,7 @@ namespace WeltaRia
             lConfigurator = new WindowAndDoorConfigurator();
          }
 
-         lConfigurator.UseRaptorDBForTestPK = UseRaptorDBForTestPK;
+         ((WindowAndDoorConfigurator)lConfigurator).UseRaptorDBForTestPK = UseRaptorDBForTestPK;
          lConfigurator.DebugMode = true;
          lConfigurator.DataAccessMode = dataAccessMode;
          if (parentForm != null)
@@ -92,13 +92,13 @@ namespace WeltaRia
                parentForm.Invoke(new MethodInvoker(delegate 
                {
                   lConfigurator.ParentWindowHandle = parentForm.Handle;
-                  lConfigurator.AppIcon = parentForm.Icon;
+                  ((IConfiguratorNoDomain)lConfigurator).AppIcon = parentForm.Icon;
                }));
             }
             else
             {
                lConfigurator.ParentWindowHandle = parentForm.Handle;
-               lConfigurator.AppIcon = parentForm.Icon;
+               ((IConfiguratorNoDomain)lConfigurator).AppIcon = parentForm.Icon;
             }
          }
          lConfigurator.CurrentVersion = CS.Version;

@@ -31,7 +31,7 @@ namespace ZALDETIA.IDataAccess
         DateTime GetLockTime(Guid QuoteID);
 
         /// <summary>The user the data access works for.</summary>
-        Guid UserID { get; }
+        Guid UserID { get; set; }
 
         /// <summary>The configurator of the type; Guid.Empty when there is none.</summary>
         Guid GetConfiguratorID(TormeVex.ConfiguratorTypes type);

@@ -83,7 +83,7 @@ namespace ResourceScheduling.Tests
         public List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName) { throw new NotSupportedException(); }
         public int GetPublishVersion(int brandID, int pkVersion) { throw new NotSupportedException(); }
         public DateTime GetLockTime(Guid QuoteID) { throw new NotSupportedException(); }
-        public Guid UserID { get { throw new NotSupportedException(); } }
+        public Guid UserID { get { throw new NotSupportedException(); } set { throw new NotSupportedException(); } }
         public Guid GetConfiguratorID(ConfiguratorTypes type) { throw new NotSupportedException(); }
         public ZALDETIA.IDataAccess.QuoteLimitedInfo GetQuoteLimitedInfo(Guid QuoteID, bool LoadChildren) { throw new NotSupportedException(); }
         public System.Collections.ArrayList GetClientsForUser(Guid UserID, bool bManufacturer, bool DisplayIntegrationID) { throw new NotSupportedException(); }

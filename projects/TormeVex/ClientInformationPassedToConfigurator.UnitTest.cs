@@ -1,0 +1,14 @@
+namespace TormeVex
+{
+    public partial class ClientInformationPassedToConfigurator
+    {
+        /// <summary>No client: an empty client, no discounts, promotions or warranties (292's PreloadedUserClientQuote).</summary>
+        public void CreateEmptyData()
+        {
+            ClientInfo = new ClientInfo();
+            Discounts = new DiscountInfoList();
+            Promotions = new PromotionList();
+            Warranties = new WarrantyList();
+        }
+    }
+}

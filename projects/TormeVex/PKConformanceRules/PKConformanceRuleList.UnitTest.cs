@@ -1,0 +1,15 @@
+using System.Xml;
+using System.Xml.Serialization;
+
+namespace TormeVex.PKConformanceRules
+{
+    /// <summary>292's unit-test template holds its rules as a PKConformanceRuleList element and reads them back from that node.</summary>
+    [XmlRoot("PKConformanceRuleList")]
+    public partial class PKConformanceRuleList
+    {
+        public void LoadSerialization(XmlNode node)
+        {
+            LoadSerialization(node.OuterXml);
+        }
+    }
+}

@@ -1,0 +1,16 @@
+using TormeVex;
+
+namespace WeltaRia
+{
+    /// <summary>The configurator's measurement constants (292's GetMeasurementTypes: inches when nothing sets the units).</summary>
+    public static class ConfiguratorConstants
+    {
+        public static class RoutineConstants
+        {
+            public enum MeasurementType
+            {
+                Inch = ManufacturerMeasurementTypes.Imperial
+            }
+        }
+    }
+}

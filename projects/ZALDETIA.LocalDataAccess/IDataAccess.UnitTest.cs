@@ -1,0 +1,8 @@
+namespace ZALDETIA.IDataAccess
+{
+    /// <summary>What 292's PreloadedUserClientQuote asks of the quote store: the user's security settings.</summary>
+    public partial interface IDataAccess
+    {
+        string GetUserSecurity();
+    }
+}
