@@ -114,7 +114,7 @@ namespace WeltaRia
             if (user == null || user.UserID == Guid.Empty)
             {
                string lNetLocalPath = UnitTestHelperRoutines.GetPathToUserXML(toolsConfig);
-               string lUserPath = lNetLocalPath + "\\UserObject.xml";
+               string lUserPath = Path.Combine(lNetLocalPath, "UserObject.xml");
                if (File.Exists(lUserPath))
                {
                   m_oUser = new clsUser();
@@ -126,7 +126,7 @@ namespace WeltaRia
                   m_oUser.UserID = Guid.Empty;
                   m_oUser.UserName = "Unknown";
                }
-               string lSecurityPath = lNetLocalPath + "\\UserSecurity.xml";
+               string lSecurityPath = Path.Combine(lNetLocalPath, "UserSecurity.xml");
                if (File.Exists(lSecurityPath))
                {
                   m_oUser.ConfiguratorSecurityXML = File.ReadAllText(lSecurityPath);

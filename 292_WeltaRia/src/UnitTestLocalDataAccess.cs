@@ -426,7 +426,7 @@ namespace WeltaRia
             string password = string.Empty;
             // PKInfo.dat is expected in the same folder as the database. If it is absent, the
             // password is empty and the connection string has no password.
-            string pkInfoPath = Path.GetDirectoryName(DataBasePath) + "\\PKInfo.dat";
+            string pkInfoPath = Path.Combine(Path.GetDirectoryName(DataBasePath), "PKInfo.dat");
             if (File.Exists(pkInfoPath))
             {
                 password = new Encryption(XOREncryptorDecryptor.EncryptDecrypt(Encoding.UTF8.GetString(m_btPKDatKey))).Decrypt(pkInfoPath);
