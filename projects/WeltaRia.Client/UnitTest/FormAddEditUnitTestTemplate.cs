@@ -8,7 +8,7 @@ namespace WeltaRia
     /// <summary>
     /// Adds or edits a unit-test template (292's FormUnitTestTemplates): its name, what each run
     /// checks and reports, and where the automated report goes. OK writes the fields into the
-    /// options; the caller saves them. The user is fixed when the tools lock the user in.
+    /// options; the caller saves them. The template's user and client are not edited here.
     /// </summary>
     public class FormAddEditUnitTestTemplate : Form
     {
