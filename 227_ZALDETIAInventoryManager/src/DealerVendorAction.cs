@@ -8,6 +8,9 @@ namespace ZALDETIA.InventoryManager
 	{
 		Delete,  //0
 		Update,  //1
-		Add  //2
+		Add,  //2
+		None,  //3
+		AddNewDealerVendor,  //4
+		AssociationExists  //5
 	}
 }

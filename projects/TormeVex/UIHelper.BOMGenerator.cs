@@ -4,7 +4,7 @@ using System.Windows.Forms;
 namespace TormeVex
 {
     /// <summary>The forms' scaling help (015, 278 and the scheduler's 283 call it through TormeVex).</summary>
-    public static class UIHelper
+    public static partial class UIHelper
     {
         /// <summary>
         /// Scales what a form's own scaling leaves as it was: the column widths of its list views
