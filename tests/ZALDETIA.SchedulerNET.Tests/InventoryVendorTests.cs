@@ -88,6 +88,18 @@ namespace ZALDETIA.SchedulerNET.Tests
             return locations;
         }
 
+        public DataTable LandedCostTemplates = new DataTable();
+        public List<string> Templates = new List<string>();
+
+        public override DataTable GetLandedCostTemplatesForVendorSetup(int VendorID) { return LandedCostTemplates; }
+
+        public override void UpdateVendorsToLandedCostTemplates(int VendorID, string TemplateIDs) { Templates.Add("vendor " + VendorID + ": " + TemplateIDs); }
+
+        public override void UpdateVendorPartLocationsToLandedCostTemplates(int VendorID, int ItemID, int BranchID, string TemplateIDs)
+        {
+            Templates.Add("item " + ItemID + " at " + BranchID + ": " + TemplateIDs);
+        }
+
         public override void SaveItemLocationDefaultVendor(ItemLocation Location)
         {
             Writes.Add("default vendor of item " + Location.ItemMasterID + " at " + Location.BranchID + " is " + Location.DefaultVendorID);
@@ -106,11 +118,16 @@ namespace ZALDETIA.SchedulerNET.Tests
         public InventoryVendorTests()
         {
             Directory.CreateDirectory(m_sFolder);
-            new Encryption().Encrypt("<scheduler><config /></scheduler>", Path.Combine(m_sFolder, "scheduler.config.enc"));
+            new Encryption().Encrypt("<scheduler><config LandedCosts=\"true\" /></scheduler>", Path.Combine(m_sFolder, "scheduler.config.enc"));
             SchedulerConfiguration config = new SchedulerConfiguration(m_sFolder, "");
             clsUser user = new clsUser { UserName = "buyer", UserID = Guid.NewGuid(),
                 SecurityXML = "<ZALDETIASecurity><TPVendorAdd Value=\"1\" /><TPVendorEdit Value=\"1\" /></ZALDETIASecurity>" };
             m_oData.Initialize("", "", "", Guid.Empty, config, user, "");
+            foreach (string column in new[] { "LandedCostTemplateID", "Name", "Description", "UseForVendor", "AlwaysApply" })
+                m_oData.LandedCostTemplates.Columns.Add(column, column.EndsWith("ID") ? typeof(int) : column.StartsWith("Use") || column.StartsWith("Always") ? typeof(bool) : typeof(string));
+            m_oData.LandedCostTemplates.Rows.Add(5, "Freight", "", true, false);
+            m_oData.LandedCostTemplates.Rows.Add(6, "Duty", "", false, false);
+            m_oData.LandedCostTemplates.Rows.Add(9, "Handling", "", false, true);
             m_oData.Vendors[7] = new TormeVex.Inventory.Vendor { ID = 7, Name = "Acme", City = "Dayton" };
             m_oSetup = new SetupVendor(new clsApplicationObject { User = user }, config, m_oData);
             m_oSetup.InitializeAll(new List<VendorLimitedInfo> { new VendorLimitedInfo { ID = 7, Name = "Acme" } });
@@ -205,7 +222,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
-        public void AVendorPartAddedForAnItemIsSavedAtTheChosenLocationAndMadeItsDefaultVendor()
+        public void AVendorPartAddedForAnItemIsSavedAtTheChosenLocationWithItsTemplatesAndMadeItsDefaultVendor()
         {
             m_oData.Locations.Add(new ItemLocation { ItemMasterID = 42, BranchID = 3, Branch = "Main" });
             AddEditVendor editor = OpenVendor(7);
@@ -216,9 +233,13 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Find<TextBox>(part, "txtPartNumber").Text = "AC-100";
                 Find<TextBox>(part, "txtCost").Text = "2.5";
                 Find<CheckBox>(part, "chkDefault").Checked = true;
+                CheckedListBox templates = Find<CheckedListBox>(part, "lstLandedCosts");
+                Assert.Equal(new[] { "Freight", "Duty" }, templates.Items.Cast<object>().Select(t => t.ToString()));
+                templates.SetItemChecked(1, true);
             });
 
             Assert.True(accepted);
+            Assert.Equal(new[] { "item 42 at 3: 5,6" }, m_oData.Templates);
             Assert.Equal(new[] { "part AC-100 of item 42 at 3", "default vendor of item 42 at 3 is 7" }, m_oData.Writes);
             Assert.Equal(2.5, m_oData.Parts.Single().Cost);
             Assert.Equal("AC-100", Find<ListView>(editor, "lvVendorParts").Items[0].Text);

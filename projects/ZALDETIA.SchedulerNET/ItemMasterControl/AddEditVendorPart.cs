@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Drawing;
+using System.Linq;
 using System.Windows.Forms;
 using ZALDETIA.InventoryManager;
 using ZALDETIA.SchedulerNET;
@@ -11,8 +12,10 @@ namespace ZALDETIA.ItemMasterControl
     /// Adds or edits one vendor part at one location (231's vendor set-up opens it; in no part, written
     /// from its calls in its plainest form): the item by code, its location, the vendor's part number,
     /// description, cost and lead time, whether it applies to all the item's locations and whether the
-    /// vendor is the location's default. OK writes the entries into the vendor part handed in. The
-    /// dialog offers no landed cost or discount templates, so none are chosen.
+    /// vendor is the location's default, and, where the configuration uses them, the vendor's landed cost
+    /// and discount templates for the part (those the vendor uses ticked; always-apply ones are not
+    /// listed, as the vendor's own lists leave them out of what they save). OK writes the entries into
+    /// the vendor part handed in.
     /// </summary>
     public class AddEditVendorPart : Form
     {
@@ -25,6 +28,8 @@ namespace ZALDETIA.ItemMasterControl
         private readonly CheckBox chkAllLocations = new CheckBox { Name = "chkAllLocations", Text = "Use for all locations", AutoSize = true };
         private readonly CheckBox chkDefault = new CheckBox { Name = "chkDefault", Text = "Default vendor for the location", AutoSize = true };
         private readonly CheckBox chkKeepOthers = new CheckBox { Name = "chkKeepOthers", Text = "Keep at the other locations", AutoSize = true, Visible = false };
+        private readonly CheckedListBox lstLandedCosts = new CheckedListBox { Name = "lstLandedCosts", Height = 60, Visible = false };
+        private readonly CheckedListBox lstDiscounts = new CheckedListBox { Name = "lstDiscounts", Height = 60, Visible = false };
         private readonly Button btnOK = new Button { Name = "btnOK", Text = "OK" };
         private readonly Button btnCancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel };
         private readonly ErrorProvider errorProvider = new ErrorProvider();
@@ -47,12 +52,14 @@ namespace ZALDETIA.ItemMasterControl
             AddRow(table, "", chkAllLocations);
             AddRow(table, "", chkDefault);
             AddRow(table, "", chkKeepOthers);
+            AddRow(table, "Landed costs", lstLandedCosts);
+            AddRow(table, "Discounts", lstDiscounts);
             FlowLayoutPanel buttons = new FlowLayoutPanel { FlowDirection = FlowDirection.RightToLeft, AutoSize = true };
             buttons.Controls.Add(btnCancel);
             buttons.Controls.Add(btnOK);
             AddRow(table, "", buttons);
             Controls.Add(table);
-            ClientSize = new Size(420, 330);
+            ClientSize = new Size(420, 470);
             AcceptButton = btnOK;
             CancelButton = btnCancel;
             txtItemCode.Leave += (sender, e) => LoadLocations();
@@ -95,6 +102,27 @@ namespace ZALDETIA.ItemMasterControl
                 cboLocation.Enabled = false;
             }
             chkDefault.Checked = Location != null && Location.DefaultVendorID == VendorPart.VendorID;
+            if (DataAccess.SchedulerConfiguration.LandedCosts)
+                FillTemplates(lstLandedCosts, DataAccess.GetLandedCostTemplatesForVendorSetup(VendorPart.VendorID), "LandedCostTemplateID");
+            if (DataAccess.SchedulerConfiguration.VendorDiscounts)
+                FillTemplates(lstDiscounts, DataAccess.GetDiscountTemplatesForVendor(VendorPart.VendorID), "VendorDiscountTemplateID");
+        }
+
+        private static void FillTemplates(CheckedListBox List, System.Data.DataTable Templates, string IDColumn)
+        {
+            List.Visible = true;
+            foreach (System.Data.DataRow row in Templates.Rows)
+            {
+                if (!row.IsNull("AlwaysApply") && Convert.ToBoolean(row["AlwaysApply"]))
+                    continue;
+                List.Items.Add(new TemplateEntry(Convert.ToInt32(row[IDColumn]), row["Name"].ToString()),
+                    !row.IsNull("UseForVendor") && Convert.ToBoolean(row["UseForVendor"]));
+            }
+        }
+
+        private static List<int> CheckedIDs(CheckedListBox List)
+        {
+            return List.CheckedItems.Cast<TemplateEntry>().Select(t => t.ID).ToList();
         }
 
         /// <summary>The location's default vendor is to be this vendor.</summary>
@@ -109,16 +137,16 @@ namespace ZALDETIA.ItemMasterControl
             get { return chkKeepOthers.Checked; }
         }
 
-        /// <summary>The landed cost templates chosen, comma separated (the dialog offers none).</summary>
+        /// <summary>The landed cost templates ticked, comma separated.</summary>
         public string LandedCostTemplateIDs
         {
-            get { return string.Empty; }
+            get { return string.Join(",", CheckedIDs(lstLandedCosts)); }
         }
 
-        /// <summary>The discount templates chosen (the dialog offers none).</summary>
+        /// <summary>The discount templates ticked.</summary>
         public List<int> VendorDiscountTemplateIDs
         {
-            get { return new List<int>(); }
+            get { return CheckedIDs(lstDiscounts); }
         }
 
         private int m_iItemID;
@@ -176,6 +204,23 @@ namespace ZALDETIA.ItemMasterControl
             m_oVendorPart.LeadTime = (int)numLeadTime.Value;
             m_oVendorPart.ApplyToAllLocations = chkAllLocations.Checked;
             DialogResult = DialogResult.OK;
+        }
+
+        private class TemplateEntry
+        {
+            public readonly int ID;
+            private readonly string m_sName;
+
+            public TemplateEntry(int ID, string Name)
+            {
+                this.ID = ID;
+                m_sName = Name;
+            }
+
+            public override string ToString()
+            {
+                return m_sName;
+            }
         }
 
         private class LocationEntry
