@@ -142,6 +142,12 @@ namespace ParadigmPlus.Tests
                 Assert.False(oVendor.HasException);
                 Assert.Contains("Lake house", oListener.OutputData);
                 oVendor.QuoteClosed -= oListener.Closed;
+                // Asked to edit it, Form1 opens it on screen (the call waits for the window's thread).
+                System.Threading.Tasks.Task<bool> oEdit = System.Threading.Tasks.Task.Run(() => oVendor.RunFunction("<QuoteInputData Action=\"EditQuote\" QuoteID=\"" + oQuote.QuotationID + "\" />", out string sEditOutput));
+                while (!oEdit.IsCompleted)
+                    Application.DoEvents();
+                Assert.True(oEdit.Result);
+                Assert.Equal("Lake house -  (opened)", ((QuoteControl)oForm.Controls["m_oQuoteControl"]).SelectedTab.Text);
                 File.Delete(Path.Combine(ProgramFolder, oQuote.QuotationID.ToString()));
 
                 oAppObject.NetworkIsAvailable = false;
@@ -217,6 +223,19 @@ namespace ParadigmPlus.Tests
         public override void AfterCustomMenuOptionClickEvent(AfterCustomMenuOptionClickEventInfo parameters)
         {
             parameters.IDsOfQuotesCreated.Add(CreatedQuote);
+        }
+
+        /// <summary>A quote named Refused is not opened; an opened one gets its name shown again.</summary>
+        public override bool BeforeQuoteOpen(clsQuotation oQuote, clsApplicationObject oAppObject)
+        {
+            return oQuote.QuotationName != "Refused";
+        }
+
+        public override bool AfterQuoteOpen(clsQuotation oQuote, clsApplicationObject oAppObject)
+        {
+            oQuote.QuotationName += " (opened)";
+            RefreshQuote = true;
+            return true;
         }
 
         public override void BeforeLaunchBraberen(BeforeLaunchBraberenInfo launchInfo)
