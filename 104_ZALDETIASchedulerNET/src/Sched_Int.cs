@@ -483,6 +483,7 @@ namespace ZALDETIA.SchedulerNET
         WorkorderManagementPrintLabel = Labels,
         WorkOrderManagementCutListReport = CutList,
         PackingSlipReport = PackingSlip,
+        AutoGenerateInterCompanyPurchaseOrders = 50,
     }
 
     /// <summary>
