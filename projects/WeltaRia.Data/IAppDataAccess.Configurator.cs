@@ -9,7 +9,7 @@ namespace WeltaRia.Data
     /// <summary>
     /// What the configurator (172) calls on the brand's data access; LocalDataAccess and RemoteDataAccess hold them.
     /// </summary>
-    public partial interface IAppDataAccess : IDisposable
+    public partial interface IAppDataAccess : IDisposable, IWindowDataAccess
     {
         DBSchemaVersions CurrentSchemaVersion { get; }
         bool IsNomenclatureBrand { get; }
@@ -19,7 +19,6 @@ namespace WeltaRia.Data
 
         void ApplyPreferences(object windowOrWindowGroup, ref int WindowPrefsUsed);
         LimitationValueList GetLimitationValues(int SeriesID, ProductTypes PType, WindowTypes Shape, ProductTypes BasePType, ProductConfigurations PConf, bool InternalUser);
-        object GetWindow(int WID, object windowSet);
         QuickCode GetQuickCode(string QuickCode);
 
         Guid AddWindowStandard(Guid StandardID, string Name, float Height, float Width, string Serialization, int HashValue, int WID, int WSID, Guid GroupID);

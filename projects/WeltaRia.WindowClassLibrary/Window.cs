@@ -8,6 +8,13 @@ namespace WeltaRia
     {
         public int SeqID { get; set; }
 
+        /// <summary>A window starts with no sub-unit name: empty, as the PK library's sub-unit searches read it.</summary>
+        public Window()
+        {
+            SubUnitName = string.Empty;
+            SubUnitDisplayName = string.Empty;
+        }
+
         /// <summary>Raised when the grille application changes: the window keeps nothing of its own to update.</summary>
         public override void GrilleAppChange()
         {

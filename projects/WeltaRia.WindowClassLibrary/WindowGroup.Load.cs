@@ -10,7 +10,8 @@ namespace WeltaRia
     {
         /// <summary>
         /// Reads back what GetSerialization writes: the group's settings, mulls and dimensions, then
-        /// each window set (the group's set of that ID, or a new one) with its windows. Returns the
+        /// each window set (the group's set of that ID, else the brand's of its WSID through the data
+        /// access, a plain one without) with its windows. Returns the
         /// load messages: an empty messages node when writeMessagesNode is set.
         /// </summary>
         public string LoadSerialization(XmlDocument oDoc, bool CheckPKUpdate, bool NewLineItemIDs, clsPreferencesList oPrefs, bool writeMessagesNode)
@@ -58,7 +59,8 @@ namespace WeltaRia
                 AWindowset windowset = WindowSets.Find(ws => ws.ID == id);
                 if (windowset == null)
                 {
-                    windowset = new Windowset { LibraryObject = LibraryObject, ParadigmPlusAppConfig = ParadigmPlusAppConfig, DataAccess = DataAccess };
+                    windowset = DataAccess?.GetWindowSet(Int(node, "wsid", 0)) as AWindowset
+                        ?? new Windowset { LibraryObject = LibraryObject, ParadigmPlusAppConfig = ParadigmPlusAppConfig, DataAccess = DataAccess };
                     WindowSets.Add(windowset);
                 }
                 windowset.ParentWindowGroup = this;

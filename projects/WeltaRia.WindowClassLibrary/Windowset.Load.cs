@@ -7,7 +7,7 @@ namespace WeltaRia
 {
     public partial class Windowset
     {
-        /// <summary>Reads back a windowset element as GetSerialization writes it, its windows included.</summary>
+        /// <summary>Reads back a windowset element as GetSerialization writes it, its windows included (the brand's window of each WID where the data access holds them).</summary>
         internal void LoadSerialization(XmlNode node)
         {
             bLoadingWindowset = true;
@@ -90,7 +90,8 @@ namespace WeltaRia
                         window = existing;
                 if (window == null)
                 {
-                    window = new Window { LibraryObject = LibraryObject, ParadigmPlusAppConfig = ParadigmPlusAppConfig, DataAccess = DataAccess };
+                    window = (DataAccess as Data.IWindowDataAccess)?.GetWindow(Int(w, "wid", 0), this) as AWindow
+                        ?? new Window { LibraryObject = LibraryObject, ParadigmPlusAppConfig = ParadigmPlusAppConfig, DataAccess = DataAccess };
                     Windows.Add(window);
                 }
                 window.ParentWindowset = this;

@@ -6,6 +6,7 @@ using System.Linq;
 using Microsoft.CSharp;
 using TormeVex;
 using TormeVex.Brands;
+using TormeVex.NameValue;
 using WeltaRia;
 using Xunit;
 using ZALDETIA.ApplicationConfiguration;
@@ -104,81 +105,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
             string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
             try
             {
-                clsDataAccess localData = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
-                Guid configuratorID = Guid.NewGuid();
-                Execute(localData.GetDBConnection(),
-                    "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT)",
-                    "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT, LocalDataAccessType INT, CompiledPKDLLType INT)",
-                    "INSERT INTO Configurators VALUES ('" + configuratorID + "', 0, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator')",
-                    "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 4, 'PK101', " + (int)LocalDataAccessTypes.OLEDB + ", " + (int)CompiledPKDLLTypes.VBNET + ")",
-                    "CREATE TABLE BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT)",
-                    "CREATE TABLE TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased TEXT)",
-                    "CREATE TABLE UsersToBrands (UserID TEXT, BrandID INT)",
-                    "INSERT INTO BrandVersions VALUES (0, 101, 0, 101)");
-                ConfiguratorStruct newest = localData.GetNewestVersion(configuratorID);
-
-                // The version's brand database (the main brand's) with one window set of one window.
-                string pkFolder = Path.Combine(pkRoot, "PK101");
-                Guid colors = Guid.NewGuid(), color = Guid.NewGuid();
-                Directory.CreateDirectory(pkFolder);
-                Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkFolder, "ParadigmPlus.db3")),
-                    "CREATE TABLE DBSchema (SchemaVersion int)",
-                    "INSERT INTO DBSchema VALUES (4)",
-                    "CREATE TABLE windowsets (windowsetid int, Moniker text, DISPNAME text, NAME text, TreeID int, Facing int, Stackable int, KeepGrowVisible int, CenterStack int, MullsDefineStandard int)",
-                    "INSERT INTO windowsets VALUES (7, 'WS7', 'Double Hung', 'DH', 3, 0, 1, 0, 1, 1)",
-                    "CREATE TABLE Dimensions (DimensionID text, BackendName text, DisplayName text, DimensionOrder int, DimensionValue real, MeasurementType int, QuestionType int, Visible int, locked int, uomConvert int, CommonLogicValue int, IncludeInAttributeDisplay int, ConsistencyCheck int, ConsistencyCheckLockedForExternal int, RequireAllUnitsInWindowSetSelected int, UnansweredStopType int, ShowAlternateUOM int, AnswerID text)",
-                    "CREATE TABLE WindowSetsToDimensions (WindowSetID int, DimensionID text)",
-                    "CREATE TABLE DimensionAnswers (AnswerID text, DisplayName text, FloatValue real, AnswerOrder int, Visible int, BackendName text, HelpImage text, HelpDescription text, InfoLinkURL text, InfoLinkIconURL text, InfoLinkToolTipMessage text)",
-                    "CREATE TABLE DimensionsToDimensionAnswers (DimensionID text, AnswerID text, WindowSetID int)",
-                    "CREATE TABLE DimensionAnswersHoverData (AnswerID text, Text text)",
-                    "CREATE TABLE LayoutQuestions (QuestionID text, Visible int, DisplayName text, QuestionType int, uomConversion int, CallQuestionChangeLogic int, QuestionOrder int, LayoutQuestionType int, BackendName text)",
-                    "CREATE TABLE WindowSetsToLayoutQuestions (WindowSetID int, QuestionID text, DefaultAnswer text)",
-                    "CREATE TABLE LayoutAnswers (AnswerID text, Visible int, DisplayName text, StringValue text, FloatValue real, BackendName text, HelpImage text, HelpDescription text, AnswerOrder int)",
-                    "CREATE TABLE LayoutQuestionsToAnswers (WindowSetID int, QuestionID text, AnswerID text)",
-                    "CREATE TABLE LayoutAnswersHoverData (AnswerID text, Text text)",
-                    "CREATE TABLE WindowSetSystemSettings (ID text, WindowSetID int, Name text, SysValue real)",
-                    "CREATE TABLE WindowSystemSettings (ID text, WindowID int, Name text, SysValue real)",
-                    "CREATE TABLE WindowDimensions (DimensionID text, DimensionOrder int)",
-                    "CREATE TABLE WindowsToDimensions (WindowID int, DimensionID text, DefinesStandard int)",
-                    "CREATE TABLE WindowDimensionAnswers (AnswerID text, DisplayName text, FloatValue real, AnswerOrder int, Visible int, BackendName text, HelpImage text, HelpDescription text, InfoLinkURL text, InfoLinkIconURL text, InfoLinkToolTipMessage text)",
-                    "CREATE TABLE WindowDimensionsToDimensionAnswers (DimensionID text, AnswerID text, WindowID int)",
-                    "CREATE TABLE WindowDimensionAnswersHoverData (AnswerID text, Text text)",
-                    "CREATE TABLE GrilleApp (GAI int, DisplayName text, BarThickness real, ExteriorOffset real, InteriorOffset real, InternalOffset real, LightSpeedOffsetHead real, LightSpeedOffsetSide real, MinDistance real, TDL int, Moniker text, GrilleAppOrder int, helpimage text, HelpDescription text)",
-                    "CREATE TABLE GrilleAppToWindow (GAI int, WindowID int)",
-                    "CREATE TABLE GrilleAppTypeAnswerHoverData (AnswerID int, Text text)",
-                    "CREATE TABLE GrillePattern (GPI int, DisplayName text, Moniker text, GrillePatternOrder int, HelpImage text, HelpDescription text, IsStandardPattern int, ParentGrillePatternID int, BackendName text)",
-                    "CREATE TABLE GrillePatternToWindow (GPI int, WindowID int)",
-                    "CREATE TABLE windows (windowid int, Moniker text, WrapID int)",
-                    "INSERT INTO windows VALUES (12, 'W12', 1)",
-                    "CREATE TABLE QuestionGroups (GroupID text, GroupName text, BackendName text, GroupOrder int)",
-                    "INSERT INTO QuestionGroups VALUES ('" + colors + "', 'Colors', 'COLORS', 1)",
-                    "CREATE TABLE Questions (QuestionID text, GroupID text, CausesRedraw int, QuestionType int, uomConversion int, Visible int, BackendName text, CommonLogicValue int, DeleteGlass int, QuestionOrder int, DisplayName text)",
-                    "INSERT INTO Questions VALUES ('" + color + "', '" + colors + "', 0, 0, 0, 1, 'COLOR', 0, 0, 1, 'Color')",
-                    "CREATE TABLE WindowsToQuestions (WindowID int, QuestionID text, DefinesStandard int, DefaultAnswer text)",
-                    "INSERT INTO WindowsToQuestions VALUES (12, '" + color + "', 0, 'WHITE')",
-                    "CREATE TABLE Answers (AnswerID text, Visible int, DisplayName text, StringValue text, FloatValue real, AnswerOrder int, BackendName text, HelpImage text, HelpDescription text)",
-                    "INSERT INTO Answers VALUES ('" + Guid.NewGuid() + "', 1, 'White', 'WHITE', 0, 1, 'WHITE', '', ''), ('" + Guid.NewGuid() + "', 1, 'Black', 'BLACK', 40, 2, 'BLACK', '', '')",
-                    "CREATE TABLE WindowQuestionsToAnswers (WindowID int, QuestionID text, AnswerID text, leadtime int)",
-                    "INSERT INTO WindowQuestionsToAnswers SELECT 12, '" + color + "', AnswerID, 0 FROM Answers",
-                    "CREATE TABLE WrappingQuestionGroups (GroupID text, GroupName text, BackendName text, GroupOrder int)",
-                    "CREATE TABLE WrappingQuestions (QuestionID text, GroupID text, QuestionOrder int)",
-                    "CREATE TABLE WrapToQuestions (WrapID int, QuestionID text, DefaultAnswer text)");
-
-                // The brand's PK scripts, compiled over the model's generic classes; its window group class is 074's, from the build.
-                CompilePK(Path.Combine(pkFolder, "ws", "WS7.dll"), "namespace WeltaRia.LoadedWindowSets { public class WSID7 : WeltaRia.Windowset { public WSID7() { SeriesName = \"Classic\"; } " +
-                    "public override void ApplyLayoutChangesWrap() { if (Windows.Count == 0) Windows.Add((WeltaRia.AWindow)((WeltaRia.Data.LocalDataAccess)DataAccess).GetWindow(12)); } } }");
-                CompilePK(Path.Combine(pkFolder, "w", "W12.dll"), "namespace WeltaRia.LoadedWindows { public class WID12 : WeltaRia.Window { } }");
-                CompilePK(Path.Combine(pkFolder, "library", "Library.dll"), "namespace WeltaRia.Library { public class Library : WeltaRia.VSALibrary { } }");
-                Directory.CreateDirectory(Path.Combine(pkFolder, "windowgroup"));
-                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WindowGroup.dll"), Path.Combine(pkFolder, "windowgroup", "WindowGroup.dll"));
-                // The brand's unit: its wrapping class, and its common's description and price rules over the unit's window.
-                CompilePK(Path.Combine(pkFolder, "wrap", "WRAP1.dll"), "namespace WeltaRia.Wrapping { public class WRAP1 : WeltaRia.AVSAWrapping { } }");
-                CompilePK(Path.Combine(pkFolder, "common", "Common.dll"), "namespace WeltaRia.Common { public class Common : WeltaRia.AVSACommon { " +
-                    "WeltaRia.Answer Color { get { return ((WeltaRia.AWindow)Windows[0]).QuestionGroups.FindQuestion(\"COLOR\").CurrentAnswer; } } " +
-                    "public override void GenerateDescriptions() { ShortDescription = \"Double Hung, \" + Color.DisplayName; } " +
-                    "public override void Pricing() { PricingModifiers.Clear(); PricingModifiers.Add(new TormeVex.NameValue.clsNameValueVisible(\"Base\", (100 + Color.FloatValue).ToString(), true)); } } }");
-
-                CallConfigurator callConfigurator = new CallConfigurator(newest, null, localData, null, Guid.Empty, null, null);
+                CallConfigurator callConfigurator = ConfiguratorOverABrand(folder, pkRoot);
                 CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
                 Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
                 TormeVex.Quotation.clsLineItemMaster line = parameters.LineItemMaster;
@@ -203,10 +130,120 @@ namespace ZALDETIA.CallOldParadigm.Tests
             }
         }
 
+        [Fact]
+        public void EditingAnAnswerOfASavedLineChangesItsDescriptionAndPrice()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            try
+            {
+                CallConfigurator callConfigurator = ConfiguratorOverABrand(folder, pkRoot);
+                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
+                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
+                TormeVex.Quotation.clsLineItemMaster line = parameters.LineItemMaster;
+
+                // The saved line is read back on the brand's classes and its window's colour answered by name.
+                NameGuidValueList answers = new NameGuidValueList { new NameGuidValue(Guid.Empty, "COLOR", "BLACK") };
+                Assert.True(callConfigurator.SetPKData(ref line, answers));
+                Assert.Contains("<answername Value=\"Black\" />", line.UnitConfiguration);
+                Assert.Equal("Double Hung, Black", line.LineItems[0].Description);
+                Assert.Equal(140f, line.LineItems[0].DealerPrice);
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
+            }
+        }
+
+        /// <summary>A configurator of the newest version over a brand database of one window set of one window, with its PK classes.</summary>
+        private static CallConfigurator ConfiguratorOverABrand(string folder, string pkRoot)
+        {
+            clsDataAccess localData = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
+            Guid configuratorID = Guid.NewGuid();
+            Execute(localData.GetDBConnection(),
+                "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT)",
+                "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT, LocalDataAccessType INT, CompiledPKDLLType INT)",
+                "INSERT INTO Configurators VALUES ('" + configuratorID + "', 0, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator')",
+                "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 4, 'PK101', " + (int)LocalDataAccessTypes.OLEDB + ", " + (int)CompiledPKDLLTypes.VBNET + ")",
+                "CREATE TABLE BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT)",
+                "CREATE TABLE TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased TEXT)",
+                "CREATE TABLE UsersToBrands (UserID TEXT, BrandID INT)",
+                "INSERT INTO BrandVersions VALUES (0, 101, 0, 101)");
+            ConfiguratorStruct newest = localData.GetNewestVersion(configuratorID);
+
+            // The version's brand database (the main brand's) with one window set of one window.
+            string pkFolder = Path.Combine(pkRoot, "PK101");
+            Guid colors = Guid.NewGuid(), color = Guid.NewGuid();
+            Directory.CreateDirectory(pkFolder);
+            Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkFolder, "ParadigmPlus.db3")),
+                "CREATE TABLE DBSchema (SchemaVersion int)",
+                "INSERT INTO DBSchema VALUES (4)",
+                "CREATE TABLE windowsets (windowsetid int, Moniker text, DISPNAME text, NAME text, TreeID int, Facing int, Stackable int, KeepGrowVisible int, CenterStack int, MullsDefineStandard int)",
+                "INSERT INTO windowsets VALUES (7, 'WS7', 'Double Hung', 'DH', 3, 0, 1, 0, 1, 1)",
+                "CREATE TABLE Dimensions (DimensionID text, BackendName text, DisplayName text, DimensionOrder int, DimensionValue real, MeasurementType int, QuestionType int, Visible int, locked int, uomConvert int, CommonLogicValue int, IncludeInAttributeDisplay int, ConsistencyCheck int, ConsistencyCheckLockedForExternal int, RequireAllUnitsInWindowSetSelected int, UnansweredStopType int, ShowAlternateUOM int, AnswerID text)",
+                "CREATE TABLE WindowSetsToDimensions (WindowSetID int, DimensionID text)",
+                "CREATE TABLE DimensionAnswers (AnswerID text, DisplayName text, FloatValue real, AnswerOrder int, Visible int, BackendName text, HelpImage text, HelpDescription text, InfoLinkURL text, InfoLinkIconURL text, InfoLinkToolTipMessage text)",
+                "CREATE TABLE DimensionsToDimensionAnswers (DimensionID text, AnswerID text, WindowSetID int)",
+                "CREATE TABLE DimensionAnswersHoverData (AnswerID text, Text text)",
+                "CREATE TABLE LayoutQuestions (QuestionID text, Visible int, DisplayName text, QuestionType int, uomConversion int, CallQuestionChangeLogic int, QuestionOrder int, LayoutQuestionType int, BackendName text)",
+                "CREATE TABLE WindowSetsToLayoutQuestions (WindowSetID int, QuestionID text, DefaultAnswer text)",
+                "CREATE TABLE LayoutAnswers (AnswerID text, Visible int, DisplayName text, StringValue text, FloatValue real, BackendName text, HelpImage text, HelpDescription text, AnswerOrder int)",
+                "CREATE TABLE LayoutQuestionsToAnswers (WindowSetID int, QuestionID text, AnswerID text)",
+                "CREATE TABLE LayoutAnswersHoverData (AnswerID text, Text text)",
+                "CREATE TABLE WindowSetSystemSettings (ID text, WindowSetID int, Name text, SysValue real)",
+                "CREATE TABLE WindowSystemSettings (ID text, WindowID int, Name text, SysValue real)",
+                "CREATE TABLE WindowDimensions (DimensionID text, DimensionOrder int)",
+                "CREATE TABLE WindowsToDimensions (WindowID int, DimensionID text, DefinesStandard int)",
+                "CREATE TABLE WindowDimensionAnswers (AnswerID text, DisplayName text, FloatValue real, AnswerOrder int, Visible int, BackendName text, HelpImage text, HelpDescription text, InfoLinkURL text, InfoLinkIconURL text, InfoLinkToolTipMessage text)",
+                "CREATE TABLE WindowDimensionsToDimensionAnswers (DimensionID text, AnswerID text, WindowID int)",
+                "CREATE TABLE WindowDimensionAnswersHoverData (AnswerID text, Text text)",
+                "CREATE TABLE GrilleApp (GAI int, DisplayName text, BarThickness real, ExteriorOffset real, InteriorOffset real, InternalOffset real, LightSpeedOffsetHead real, LightSpeedOffsetSide real, MinDistance real, TDL int, Moniker text, GrilleAppOrder int, helpimage text, HelpDescription text)",
+                "CREATE TABLE GrilleAppToWindow (GAI int, WindowID int)",
+                "CREATE TABLE GrilleAppTypeAnswerHoverData (AnswerID int, Text text)",
+                "CREATE TABLE GrillePattern (GPI int, DisplayName text, Moniker text, GrillePatternOrder int, HelpImage text, HelpDescription text, IsStandardPattern int, ParentGrillePatternID int, BackendName text)",
+                "CREATE TABLE GrillePatternToWindow (GPI int, WindowID int)",
+                "CREATE TABLE windows (windowid int, Moniker text, WrapID int)",
+                "INSERT INTO windows VALUES (12, 'W12', 1)",
+                "CREATE TABLE QuestionGroups (GroupID text, GroupName text, BackendName text, GroupOrder int)",
+                "INSERT INTO QuestionGroups VALUES ('" + colors + "', 'Colors', 'COLORS', 1)",
+                "CREATE TABLE Questions (QuestionID text, GroupID text, CausesRedraw int, QuestionType int, uomConversion int, Visible int, BackendName text, CommonLogicValue int, DeleteGlass int, QuestionOrder int, DisplayName text)",
+                "INSERT INTO Questions VALUES ('" + color + "', '" + colors + "', 0, 0, 0, 1, 'COLOR', 0, 0, 1, 'Color')",
+                "CREATE TABLE WindowsToQuestions (WindowID int, QuestionID text, DefinesStandard int, DefaultAnswer text)",
+                "INSERT INTO WindowsToQuestions VALUES (12, '" + color + "', 0, 'WHITE')",
+                "CREATE TABLE Answers (AnswerID text, Visible int, DisplayName text, StringValue text, FloatValue real, AnswerOrder int, BackendName text, HelpImage text, HelpDescription text)",
+                "INSERT INTO Answers VALUES ('" + Guid.NewGuid() + "', 1, 'White', 'WHITE', 0, 1, 'WHITE', '', ''), ('" + Guid.NewGuid() + "', 1, 'Black', 'BLACK', 40, 2, 'BLACK', '', '')",
+                "CREATE TABLE WindowQuestionsToAnswers (WindowID int, QuestionID text, AnswerID text, leadtime int)",
+                "INSERT INTO WindowQuestionsToAnswers SELECT 12, '" + color + "', AnswerID, 0 FROM Answers",
+                "CREATE TABLE WrappingQuestionGroups (GroupID text, GroupName text, BackendName text, GroupOrder int)",
+                "CREATE TABLE WrappingQuestions (QuestionID text, GroupID text, QuestionOrder int)",
+                "CREATE TABLE WrapToQuestions (WrapID int, QuestionID text, DefaultAnswer text)");
+
+            // The brand's PK scripts, compiled over the model's generic classes; its window group class is 074's, from the build.
+            CompilePK(Path.Combine(pkFolder, "ws", "WS7.dll"), "namespace WeltaRia.LoadedWindowSets { public class WSID7 : WeltaRia.Windowset { public WSID7() { SeriesName = \"Classic\"; } " +
+                "public override void ApplyLayoutChangesWrap() { if (Windows.Count == 0) Windows.Add((WeltaRia.AWindow)((WeltaRia.Data.LocalDataAccess)DataAccess).GetWindow(12)); } } }");
+            CompilePK(Path.Combine(pkFolder, "w", "W12.dll"), "namespace WeltaRia.LoadedWindows { public class WID12 : WeltaRia.Window { } }");
+            CompilePK(Path.Combine(pkFolder, "library", "Library.dll"), "namespace WeltaRia.Library { public class Library : WeltaRia.VSALibrary { } }");
+            Directory.CreateDirectory(Path.Combine(pkFolder, "windowgroup"));
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WindowGroup.dll"), Path.Combine(pkFolder, "windowgroup", "WindowGroup.dll"));
+            // Its PK library 220, which draws each window (the build's reads the brand database over OleDb, which Mono lacks).
+            CompilePK(Path.Combine(pkFolder, "library", "PK220.dll"), "namespace WeltaRia.PKLibrary { public class WindowDrawing : WeltaRia.AVSAPKLibrary { public void WindowDrawMe(WeltaRia.AWindow window) { } } }");
+            // The brand's unit: its wrapping class, and its common's description and price rules over the unit's window.
+            CompilePK(Path.Combine(pkFolder, "wrap", "WRAP1.dll"), "namespace WeltaRia.Wrapping { public class WRAP1 : WeltaRia.AVSAWrapping { } }");
+            CompilePK(Path.Combine(pkFolder, "common", "Common.dll"), "namespace WeltaRia.Common { public class Common : WeltaRia.AVSACommon { " +
+                "WeltaRia.Answer Color { get { return ((WeltaRia.AWindow)Windows[0]).QuestionGroups.FindQuestion(\"COLOR\").CurrentAnswer; } } " +
+                "public override void GenerateDescriptions() { ShortDescription = \"Double Hung, \" + Color.DisplayName; } " +
+                "public override void Pricing() { PricingModifiers.Clear(); PricingModifiers.Add(new TormeVex.NameValue.clsNameValueVisible(\"Base\", (100 + Color.FloatValue).ToString(), true)); } } }");
+
+            return new CallConfigurator(newest, null, localData, null, Guid.Empty, null, null);
+        }
+
         private static void CompilePK(string path, string source)
         {
             Directory.CreateDirectory(Path.GetDirectoryName(path));
-            string[] references = AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic && a.Location.Length > 0).Select(a => a.Location)
+            string[] references = AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic && File.Exists(a.Location)).Select(a => a.Location)
                 .Union(new[] { typeof(Windowset).Assembly.Location, typeof(WeltaRia.Data.LocalDataAccess).Assembly.Location }).ToArray();
             CompilerResults results = new CSharpCodeProvider().CompileAssemblyFromSource(new CompilerParameters(references, path), source);
             Assert.False(results.Errors.HasErrors, string.Join("\n", results.Errors.Cast<CompilerError>()));

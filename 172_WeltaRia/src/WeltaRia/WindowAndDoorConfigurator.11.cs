@@ -620,6 +620,7 @@ namespace WeltaRia
 
 				wg_local.DrawMe();
 				lom = this.ConvertWGToLIMForExistingLine(lom, wg_local, false, true, false, true, false, false, true, InitialConfigurationMethods.Direct, false, null, false);
+				bRetVal = true;
 
 			} catch {
 			} finally {
