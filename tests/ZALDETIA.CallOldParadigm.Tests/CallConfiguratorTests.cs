@@ -158,6 +158,53 @@ namespace ZALDETIA.CallOldParadigm.Tests
             }
         }
 
+        [Fact]
+        public void TheBOMOfASavedLineListsItsUnit()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            try
+            {
+                CallConfigurator callConfigurator = ConfiguratorOverABrand(folder, pkRoot);
+                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
+                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
+                Guid unit = parameters.LineItemMaster.LineItems[0].LineItemID;
+
+                // The saved line is read back on the brand's classes and each item keeps its unit's bill of materials.
+                Assert.Equal("<MultiLevelBOM><LineItem ID=\"" + unit + "\"><Unit ID=\"" + unit + "\" /></LineItem></MultiLevelBOM>", callConfigurator.GenerateBOM(parameters.LineItemMaster));
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
+            }
+        }
+
+        [Fact]
+        public void ALineGivenAnAnswerTheQuestionLacksIsMadeWithAWarning()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            try
+            {
+                CallConfigurator callConfigurator = ConfiguratorOverABrand(folder, pkRoot);
+                System.Collections.Generic.Dictionary<string, PKConversionErrorLevels> errors;
+                TormeVex.Quotation.clsLineItemMaster line = callConfigurator.GetLineItemMasterFromXML(
+                    System.Xml.Linq.XElement.Parse("<line WindowsetID=\"7\"><attribute name=\"COLOR\" value=\"PURPLE\" /></line>"), out errors, Guid.Empty);
+                Assert.Equal(PKConversionErrorLevels.Warning, errors["The question COLOR has no answer PURPLE."]);
+                Assert.Equal("Double Hung, White", line.LineItems[0].Description);
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
+            }
+        }
+
         /// <summary>A configurator of the newest version over a brand database of one window set of one window, with its PK classes.</summary>
         private static CallConfigurator ConfiguratorOverABrand(string folder, string pkRoot)
         {

@@ -148,15 +148,21 @@ namespace WeltaRia.BusinessLogic
             var root = new XElement("MultiLevelBOM");
             foreach (var unit in windowGroup.mullWindowGroups.Where(m => m.CommonDLL != null))
             {
-                var unitElement = new XElement("Unit", new XAttribute("ID", unit.ID));
-                foreach (TormeVex.MultilevelBom assembly in unit.CommonDLL.MultiLevelBOM)
-                {
-                    unitElement.Add(new XElement("Assembly", new XAttribute("Name", assembly.Name ?? string.Empty), new XAttribute("Value", assembly.Value),
-                        assembly.Parts.Cast<TormeVex.MultilevelBomPart>().Select(p => new XElement("Part", new XAttribute("ID", p.ID ?? string.Empty), new XAttribute("Value", p.Value)))));
-                }
-                root.Add(unitElement);
+                root.Add(GetUnitBOM(unit));
             }
             return root.ToString(SaveOptions.DisableFormatting);
+        }
+
+        /// <summary>A unit's bill of materials: its common's assemblies with their parts and quantities.</summary>
+        internal static XElement GetUnitBOM(AMullWindowGroup unit)
+        {
+            var unitElement = new XElement("Unit", new XAttribute("ID", unit.ID));
+            foreach (TormeVex.MultilevelBom assembly in unit.CommonDLL.MultiLevelBOM)
+            {
+                unitElement.Add(new XElement("Assembly", new XAttribute("Name", assembly.Name ?? string.Empty), new XAttribute("Value", assembly.Value),
+                    assembly.Parts.Cast<TormeVex.MultilevelBomPart>().Select(p => new XElement("Part", new XAttribute("ID", p.ID ?? string.Empty), new XAttribute("Value", p.Value)))));
+            }
+            return unitElement;
         }
 
         /// <summary>

@@ -67,8 +67,8 @@ namespace WeltaRia.BusinessLogic
 
         /// <summary>
         /// The line already in the quote made again from its group, as an edited line is: its items
-        /// keep their numbers and, when asked, overridden prices; the assessment it was configured
-        /// from is kept with it unless the group is the assessment.
+        /// keep their numbers and, when asked, overridden prices, and for a BOM their units' bills of
+        /// materials; the assessment it was configured from is kept with it unless the group is the assessment.
         /// </summary>
         public clsLineItemMaster ConvertWGToLIMForExistingLine(clsLineItemMaster oldLIM, AWindowGroup windowGroup, bool priceLockingFlag, bool generateGroupings,
             bool syncSpecialOrderBOM, bool generateSpecialBOM, bool copyLM, bool combinedUpdateAndChangeForAlternate, bool generateBOMForClientMachine,
@@ -80,6 +80,14 @@ namespace WeltaRia.BusinessLogic
             clsLineItemMaster line = ConvertWGToLIM(oldLIM, windowGroup, ConfigurationStatus.Configured, versionInfo, specialDescription, nextMinorLineNumber,
                 configurationMethod, keepOverrideDealerPricing, keepOverrideCustomerPricing);
             line.IsDealerQuoteLine = oldLIM.IsDealerQuoteLine;
+            if (forBOMGeneration)
+            {
+                // Each item keeps its unit's bill of materials, which the line's multi-level BOM reads.
+                foreach (AMullWindowGroup unit in windowGroup.mullWindowGroups.Where(m => m.CommonDLL != null && line.GetLineItem(m.ID) != null))
+                {
+                    line.GetLineItem(unit.ID).BOMXML = BusinessLogicDEC.GetUnitBOM(unit).ToString(SaveOptions.DisableFormatting);
+                }
+            }
             if (assessment != null && !primaryWindowGroupIsAssessment)
             {
                 SaveAssessmentToConfiguredLine(line, assessment, versionInfo, windowGroup, updateAssessmentBasedOnConfiguration);

@@ -28,13 +28,18 @@ namespace WeltaRia.BusinessLogic
 
         /// <summary>
         /// The line's saved window group, read back from its text on a new group of the brand's
-        /// data access (new IDs when the parameters reset them); the load's PK update messages go
-        /// to the parameters.
+        /// data access (new IDs when the parameters reset them), its units again the line's items;
+        /// the load's PK update messages go to the parameters.
         /// </summary>
         public AWindowGroup ConvertLIMToWG(clsLineItemMaster lim, ConvertLIMToWGParams parameters)
         {
             var windowGroup = (AWindowGroup)((Data.IAppDataAccess)parameters.DataAccess).GetWindowGroupStandardObject();
             parameters.PKUpdateMessages = windowGroup.LoadSerialization(lim.UnitConfiguration, parameters.CheckPKUpdate, parameters.ResetIDs, parameters.Preferences);
+            // Each unit is again the line item it was converted to (items in the units' order), unless the IDs are reset.
+            foreach (clsLineItem item in lim.LineItems.Where(i => !parameters.ResetIDs && i.LineItemOrder > 0 && i.LineItemOrder <= windowGroup.mullWindowGroups.Count))
+            {
+                windowGroup.mullWindowGroups[item.LineItemOrder - 1].ID = item.LineItemID;
+            }
             windowGroup.BaseNumber = lim.Number;
             windowGroup.Quantity = (int)lim.Quantity;
             return windowGroup;
