@@ -3,7 +3,7 @@ using SharedLibrary;
 using WeltaRia;
 using ZALDETIA.Interface.AddIn;
 using ZALDETIA.Interface.Process;
-using CommonLibrary;
+using TormeVex;
 using Microsoft.VisualBasic;
 
 namespace WeltaRia.DaldaZa
@@ -27,7 +27,7 @@ namespace WeltaRia.DaldaZa
             // Get the base window
             while (base_window.ParentWindow != null)
             {
-                base_window = base_window.ParentWindow;
+                base_window = (Window)base_window.ParentWindow;
             }
 
             string sMessage = "";
@@ -74,7 +74,7 @@ namespace WeltaRia.DaldaZa
             // Get the base window
             while (base_window.ParentWindow != null)
             {
-                base_window = base_window.ParentWindow;
+                base_window = (Window)base_window.ParentWindow;
             }
 
             nPriceBook = 7;			// 7 for US Bookshelf
@@ -136,7 +136,7 @@ namespace WeltaRia.DaldaZa
             // Get the base window
             while (base_window.ParentWindow != null)
             {
-                base_window = base_window.ParentWindow;
+                base_window = (Window)base_window.ParentWindow;
             }
 
             nPriceBook = 7;			// 7 for US Bookshelf
@@ -195,7 +195,7 @@ namespace WeltaRia.DaldaZa
             // Get the base window
             while (base_window.ParentWindow != null)
             {
-                base_window = base_window.ParentWindow;
+                base_window = (Window)base_window.ParentWindow;
             }
 
             nPriceBook = 7;			// 7 for US Bookshelf
@@ -273,7 +273,7 @@ namespace WeltaRia.DaldaZa
             // Get the base window
             while (base_window.ParentWindow != null)
             {
-                base_window = base_window.ParentWindow;
+                base_window = (Window)base_window.ParentWindow;
             }
 
             nPriceBook = 7;			// 7 for US Bookshelf
