@@ -309,7 +309,7 @@ Partial Public Class WindowsetInitialSetup
         windowset.mulls.Clear()
 
         'add for vmulls
-        windowset.mulls = windowset.DataAccess.GetWindowSetVMulls(windowset.WSID, windowset.NumberWide, 1)
+        windowset.mulls = CType(windowset.DataAccess, IAppDataAccess).GetWindowSetVMulls(windowset.WSID, windowset.NumberWide, 1)
 
         ' Appends NumberHigh - 1 mulls per column. Example: 3 wide and 2 high gives 3 appended
         ' mulls; 1 high adds none.
@@ -608,7 +608,7 @@ Partial Public Class WindowsetInitialSetup
 
 
             'Setting previous box for when importing other products that do not have previous box info
-            oMull.PreviousBox = New ZALDETIA.Controls.RenderControl.ZALDETIARectangleF(oMull.StartX, oMull.StartY, oMull.Width, oMull.Height)
+            oMull.PreviousBox = New RectangleF(oMull.StartX, oMull.StartY, oMull.Width, oMull.Height)
 
             'now started importing the mull options and questions
             If windowset.LibraryObject.ParadigmPlusAppConfig.UseExtendedMullDatabaseStructure Then
