@@ -1,0 +1,87 @@
+Imports WeltaRia
+Imports Xunit
+
+''' <summary>
+''' PK library 205's window set setup (114's WindowsetInitialSetup over 208's C# base), created by
+''' the class factory as the configurator does: a window set's start, its sync from another, and the
+''' stacking rules shown for a new unit.
+''' </summary>
+Public Class WindowsetInitialSetupTests
+
+    Private Shared Function NewSetup() As Object
+        Return ClassFactoryTests.NewFactory().GetObject("pklibrary", "205", "WindowsetInitialSetup", 0)
+    End Function
+
+    Private Shared Function UnitWithHelper(ByVal windowset As Windowset, ByVal helper As String) As Window
+        Dim question As New Question With {.BackendName = "Dynamic Defaulting Helper 2", .CurrentStringValue = helper}
+        Dim group As New QuestionGroup With {.BackendName = "Unit"}
+        group.Questions.Add(question)
+        Dim unit As New Window With {.ParentWindowset = windowset, .SubUnitName = "Unit"}
+        unit.QuestionGroups.Add(group)
+        windowset.Windows.Add(unit)
+        Return unit
+    End Function
+
+    <Fact>
+    Public Sub AWindowSetStartsWithItsNumberWideHiddenWhenItOffersOneAnswerOrThePanelsAreAsked()
+        Dim windowset As New Windowset
+        Dim numberWide As New Question With {.BackendName = "Number Wide"}
+        numberWide.Answers.Add(New Answer With {.BackendName = "1"})
+        windowset.LayoutQuestions.Add(numberWide)
+
+        NewSetup().BeforeWindowSetInitialize(windowset)
+
+        Assert.False(numberWide.Visible)
+        ' Two answers keep it shown, unless the number of panels wide is asked instead.
+        numberWide.Visible = True
+        numberWide.Answers.Add(New Answer With {.BackendName = "2"})
+        NewSetup().BeforeWindowSetInitialize(windowset)
+        Assert.True(numberWide.Visible)
+        windowset.LayoutQuestions.Add(New Question With {.BackendName = "Number of Panels Wide"})
+        NewSetup().BeforeWindowSetInitialize(windowset)
+        Assert.False(numberWide.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub AWindowSetSyncedBeforeItHasUnitsTakesTheSourcesHelperAnswersWhenItIsLaidOut()
+        Dim setup As Object = NewSetup()
+        Dim source As New Windowset With {.PropertyBag = New Hashtable}
+        UnitWithHelper(source, "Bronze")
+        Dim target As New Windowset With {.PropertyBag = New Hashtable}
+
+        setup.BeforeSyncWindowSetData(New SyncWindowSetDataParameters With {.SourceWindowset = source, .TargetWindowset = target})
+        Dim unit As Window = UnitWithHelper(target, "")
+        setup.BeforeWindowSetApplyLayoutChanges(target)
+
+        Assert.Equal("Bronze", unit.QuestionGroups("Unit").Questions("Dynamic Defaulting Helper 2").CurrentStringValue)
+        ' The link is used once.
+        Assert.False(target.PropertyBag.Contains(target.ID.ToString() & "Linked SourceWS by TargetWS for SyncWSData"))
+    End Sub
+
+    <Fact>
+    Public Sub StackingRulesHideTheNarrowMullPostUnlessItIsTheChosenOptionWhichIsMarkedInternal()
+        Dim group As New WindowGroup
+        Dim newSet As New Windowset
+        group.WindowSets.Add(New Windowset)
+        Dim standard As New MullOption With {.BackendName = "Standard", .Visible = True}
+        Dim narrow As New MullOption With {.BackendName = "Narrow (Mull Post)", .Visible = True}
+        Dim factoryMull As New Mull(MullOrientations.Vertical) With {.MullType = MullTypes.Factory, .SelectedMullOption = standard}
+        factoryMull.MullOptions = New List(Of MullOption) From {standard, narrow}
+        Dim params As New BeforeStackingRulesDisplayedParameters With {.WindowGroup = group, .NewWindowSet = newSet, .NewMull = factoryMull}
+        params.NewMulls.Add(factoryMull)
+
+        NewSetup().BeforeStackingRulesDisplayed2(params)
+
+        Assert.False(narrow.Visible)
+        Assert.True(standard.Visible)
+        ' A field mull on the narrow post keeps it shown, marked for internal users only.
+        narrow.Visible = True
+        Dim fieldMull As New Mull(MullOrientations.Horizontal) With {.MullType = MullTypes.Field, .SelectedMullOption = narrow}
+        fieldMull.MullOptions = New List(Of MullOption) From {standard, narrow}
+        params.NewMull = fieldMull
+        NewSetup().BeforeStackingRulesDisplayed2(params)
+        Assert.True(narrow.Visible)
+        Assert.Equal("QA\Milenix\Images\General\InternalIcon.jpg", narrow.HelpImage)
+    End Sub
+
+End Class
