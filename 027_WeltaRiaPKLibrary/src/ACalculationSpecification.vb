@@ -25,14 +25,18 @@ Public MustInherit Class ACalculationSpecification
     End Function
 
     ''' <summary>
-    ''' This base version always builds a StandardCalculationSpecifications and copies only
-    ''' ParallelingRadiusDrawingType. Derived classes must override Clone and CopyFromExisting
-    ''' to keep their own settings.
+    ''' This base version builds GetClonedInstance's specification (a StandardCalculationSpecifications
+    ''' unless a derived class overrides it) and copies only ParallelingRadiusDrawingType. Derived
+    ''' classes must override Clone, or GetClonedInstance, and CopyFromExisting to keep their own settings.
     ''' </summary>
     Public Overridable Function Clone() As ACalculationSpecification
-        Dim oReturn As New StandardCalculationSpecifications(AssignedADP)
+        Dim oReturn As ACalculationSpecification = GetClonedInstance()
         oReturn.CopyFromExisting(Me)
         Return oReturn
+    End Function
+
+    Protected Overridable Function GetClonedInstance() As ACalculationSpecification
+        Return New StandardCalculationSpecifications(AssignedADP)
     End Function
 
     Public Overridable Sub CopyFromExisting(ByVal SourceObject As ACalculationSpecification)

@@ -1725,7 +1725,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                                         CreatePartByLookup(oAssembly, "Vinyl Component", "B5203", "5157350", _
                                             strPartDescription, 1, "", strPartID, strSequenceCodeFrame, oInstrList, Nothing)
                                     Else
-                                        nConnectionBarbQty += BillOfMaterials_Wrapping.GetVistaLuxeConnectionBarbQuantity(dMyAssemblyQty)
+                                        nConnectionBarbQty += GetVistaLuxeConnectionBarbQuantity(dMyAssemblyQty)
                                     End If
                                     ' Only the first overlapping configuration segment counts, so
                                     ' a segment never adds barbs twice.

@@ -352,7 +352,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 If sOrientation.Contains("Side") Then
                     sngLength += sngFloorOffset
                 End If
-                iBarbQty += BillOfMaterials_Wrapping.GetVistaLuxeConnectionBarbQuantity(sngLength)
+                iBarbQty += GetVistaLuxeConnectionBarbQuantity(sngLength)
             End If
             ' Hinging "S" units get no sub frame weatherstrip. The cut length is the segment
             ' length less 1.453125; for example, a 36 segment cuts at 34.546875. Side segments

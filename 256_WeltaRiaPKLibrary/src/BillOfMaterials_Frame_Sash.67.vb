@@ -551,7 +551,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 ' Connection barbs are counted only from operator sill lengths. iPt119 stays 0
                 ' on units without an operator, and no B5211 part is then added.
                 dLength = oSeg.CompLength
-                iPt119 += BillOfMaterials_Wrapping.GetVistaLuxeConnectionBarbQuantity(dLength)
+                iPt119 += GetVistaLuxeConnectionBarbQuantity(dLength)
 
             Else
                 sBOMPart = "Interior Stop"

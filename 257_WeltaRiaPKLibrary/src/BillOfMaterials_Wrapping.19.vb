@@ -220,7 +220,7 @@ Partial Public Class BillOfMaterials_Wrapping
 	End Function
 
 	'-----------------------------------------------------------------------------------------------------------------------
-	Friend Shared Function GetVistaLuxeConnectionBarbQuantity(ByVal sLength As Single) As Integer
+	Private Function GetVistaLuxeConnectionBarbQuantity(ByVal sLength As Single) As Integer
 		Dim iQty As Integer = 0
 		' Each band includes its upper bound: 16 gives 2, 16.5 gives 3, 40 gives 4, 96 gives 6 and
 		' 96.1 gives 7. Zero or a negative length still gives 2.

@@ -42,20 +42,6 @@ Partial Public Class BillOfMaterials_Frame_Sash
     Private Sub CreateBOMParts_DoubleHung_Frame(ByVal oWindow As AWindow, ByVal oAssembly As MultilevelBom, ByVal oSegs() As CompSegment)
     End Sub
 
-    ''' <summary>The super saw's frame length added to a VistaLuxe frame segment; no part gives it, so it adds nothing.</summary>
-    Private Function GetVistaLuxeSuperSawFrameAdd(ByVal oWindow As AWindow, ByVal oSeg As CompSegment) As Single
-        Return 0
-    End Function
-
-    ''' <summary>The older VistaLuxe core's four part offsets; no part gives them, so they stay as passed.</summary>
-    Private Sub GetVistaLuxeCorePartOffsets_Old(ByVal oWindow As AWindow, ByRef sOffset1 As Single, ByRef sOffset2 As Single, ByRef sOffset3 As Single, ByRef sOffset4 As Single)
-    End Sub
-
-    ''' <summary>The connection barbs of a stop holder of the length; no part gives the rule, so it counts none.</summary>
-    Private Function GetVistaLuxeConnectionBarbQuantity_StopHolder(ByVal sLength As Single) As Integer
-        Return 0
-    End Function
-
 End Class
 
 ''' <summary>The string helpers the casing pieces call.</summary>
