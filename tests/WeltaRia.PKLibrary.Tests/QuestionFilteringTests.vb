@@ -216,4 +216,37 @@ Public Class QuestionFilteringTests
         End Using
     End Sub
 
+    ''' <summary>A bar's outline from (x1, y1) to (x2, y2), one unit wide.</summary>
+    Private Shared Function Bar(ByVal x1 As Single, ByVal y1 As Single, ByVal x2 As Single, ByVal y2 As Single) As GrilleBar
+        Dim oBar As New GrilleBar(GrilleBarTypes.FullBar) With {.DrawStartX = x1, .DrawStartY = y1, .DrawEndX = x2, .DrawEndY = y2}
+        Dim w As Single = If(x1 = x2, 0.5F, 0), h As Single = If(x1 = x2, 0, 0.5F)
+        oBar.GrilleBarSegments.AddLineSegment(x1 - w, y1 - h, x2 - w, y2 - h)
+        oBar.GrilleBarSegments.AddLineSegment(x2 - w, y2 - h, x2 + w, y2 + h)
+        oBar.GrilleBarSegments.AddLineSegment(x2 + w, y2 + h, x1 + w, y1 + h)
+        oBar.GrilleBarSegments.AddLineSegment(x1 + w, y1 + h, x1 - w, y1 - h)
+        Return oBar
+    End Function
+
+    <Fact>
+    Public Sub TheGridFilterCountsFourLitesWhereTwoBarsCross()
+        Dim filter = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1008", "GrilleAppQuestionFiltering_Grids", 0), WeltaRia.PKLibrary.GrilleAppQuestionFiltering_Grids)
+        Dim pane As New Glass With {.Width = 30, .Height = 40}
+        pane.DOSegments.AddLineSegment(0, 0, 0, 40)
+        pane.DOSegments.AddLineSegment(0, 40, 30, 40)
+        pane.DOSegments.AddLineSegment(30, 40, 30, 0)
+        pane.DOSegments.AddLineSegment(30, 0, 0, 0)
+        pane.Questions.Add(New Question With {.BackendName = "Number of Lites"})
+        Dim unit As New Window With {.Width = 30, .Height = 40}
+        unit.glass.Add(pane)
+        unit.Grillepattern = New clsGrillePattern
+        unit.Grillepattern.GrilleBars.Add(Bar(15, 0, 15, 40))
+        unit.Grillepattern.GrilleBars.Add(Bar(0, 20, 30, 20))
+        Dim total, rectangles, shapes As Integer
+
+        filter.GetABLiteCountInformation(unit, total, rectangles, shapes)
+
+        ' The bars are cut where they cross, so the four panes between them are four rectangle lites.
+        Assert.Equal({4, 4, 0}, {total, rectangles, shapes})
+    End Sub
+
 End Class
