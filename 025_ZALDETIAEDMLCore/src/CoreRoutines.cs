@@ -32,7 +32,7 @@ namespace ZALDETIA.EDMLCore
     /// <summary>
     /// A class that contains core routines to allow EDML modeling.
     /// </summary>
-    public class CoreRoutines
+    public partial class CoreRoutines
 	{
 		#region Base Routines
 

@@ -141,7 +141,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
             oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "ID", 15, 0, GenerateGenericLabel("ID", SourceModel.ID)));
 
             // Only generic-type models get the inherited type, property and component electrons.
-            if (SourceModel.Type == EdmlModelTypes.GenericType)
+            if (SourceModel.Type == ModelTypes.SimpleModel)
             {
                 SimpleModel oModel = (SimpleModel)SourceModel;
                 oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "InheritedType", 10, 0, GenerateGenericLabel("InheritedType", oModel.InheritedType)));
@@ -175,7 +175,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
             // If the type matches no case, the atom keeps the name "Property".
             switch (SourceProperty.Type)
             {
-                case PropertyTypes.StandardType:
+                case PropertyTypes.StandardProperty:
                     StandardProperty oStandardProperty = (StandardProperty)SourceProperty;
                     oAtomMolecule.Name = "Standard Property";
                     oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "FieldName", 10, 0, GenerateGenericLabel("FieldName", oStandardProperty.FieldName)));
@@ -186,7 +186,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
                         oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "DefaultValue", 10, 0, GenerateAtomFromValue(oStandardProperty.DefaultValue)));
                     }
                     break;
-                case PropertyTypes.CustomBehaviorType:
+                case PropertyTypes.CustomProperty:
                     CustomProperty oCustomProperty = (CustomProperty)SourceProperty;
                     oAtomMolecule.Name = "Custom Property";
                     if (oCustomProperty.GetValue != null)
@@ -198,7 +198,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
                         oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "SetMutator", 10, 0, GenerateAtomFromMutator(oCustomProperty.SetMutator)));
                     }
                     break;
-                case PropertyTypes.GenericType:
+                case PropertyTypes.GenericProperty:
                     GenericProperty oGenericProperty = (GenericProperty)SourceProperty;
                     oAtomMolecule.Name = "Generic Property";
                     break;
@@ -234,8 +234,8 @@ namespace ZALDETIA.EDMLDesigner.Controls
                 case ValueTypes.PropertyBinding:
                     PropertyBindingValue oPropertyBindingValue = (PropertyBindingValue)SourceValue;
                     oAtomMolecule.Name = "Property Binding Value";
-                    oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "TargetElement", 10, 0, GenerateGenericLabel("TargetElement", oPropertyBindingValue.TargetElement)));
-                    oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "TargetProperty", 10, 0, GenerateAtomFromProperty(oPropertyBindingValue.TargetProperty)));
+                    oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "TargetElement", 10, 0, GenerateGenericLabel("TargetElement", oPropertyBindingValue.Model)));
+                    oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "TargetProperty", 10, 0, GenerateAtomFromProperty(oPropertyBindingValue.Property)));
                     break;
                 case ValueTypes.Formula:
                     FormulaValue oFormulaValue = (FormulaValue)SourceValue;
@@ -271,7 +271,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
             oAtomMolecule.FillBrush = Brushes.OrangeRed;
             oAtomMolecule.ID = SourceMutator.UniqueID;
 
-            if (SourceMutator.Type == MutatorTypes.Property)
+            if (SourceMutator.Type == MutatorTypes.PropertyMutator)
             {
                 PropertyMutator oPropertyMutator = (PropertyMutator)SourceMutator;
                 oAtomMolecule.Name = "Property Mutator";
@@ -306,20 +306,20 @@ namespace ZALDETIA.EDMLDesigner.Controls
 
                     switch (oLineComponent.LineComponentType)
                     {
-                        case LineComponentTypes.StartPointEndPointLineComponent:
+                        case LineComponentTypes.StartPointEndPoint:
                             // Each cast relies on LineComponentType matching the runtime class, or
                             // it throws InvalidCastException.
                             StartPointEndPointLineComponent oStartPointEndPointLineComponent = (StartPointEndPointLineComponent)SourceComponent;
                             oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "StartPoint", 10, 0, GenerateAtomFromPoint(oStartPointEndPointLineComponent.StartPoint)));
                             oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "EndPoint", 10, 0, GenerateAtomFromPoint(oStartPointEndPointLineComponent.EndPoint)));
                             break;
-                        case LineComponentTypes.StartPointLengthAngleLineComponent:
+                        case LineComponentTypes.StartPointLengthAngle:
                             StartPointLengthAngleLineComponent oStartPointLengthAngleLineComponent = (StartPointLengthAngleLineComponent)SourceComponent;
                             oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "StartPoint", 10, 0, GenerateAtomFromPoint(oStartPointLengthAngleLineComponent.StartPoint)));
                             oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "Length", 10, 0, GenerateAtomFromValue(oStartPointLengthAngleLineComponent.Length)));
                             oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "Angle", 10, 0, GenerateAtomFromValue(oStartPointLengthAngleLineComponent.Angle)));
                             break;
-                        case LineComponentTypes.LastPointLengthAngleLineComponent:
+                        case LineComponentTypes.LastPointLengthAngle:
                             LastPointLengthAngleLineComponent LastPointLengthAngleLineComponent = (LastPointLengthAngleLineComponent)SourceComponent;
                             oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "Length", 10, 0, GenerateAtomFromValue(LastPointLengthAngleLineComponent.Length)));
                             oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "Angle", 10, 0, GenerateAtomFromValue(LastPointLengthAngleLineComponent.Angle)));
@@ -332,7 +332,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
                     oAtomMolecule.Name = "Radius Component";
                     switch (oRadiusComponent.RadiusComponentType)
                     {
-                        case RadiusComponentTypes.BrabeRenRadiusStartEndRadiusComponentRadiusComponent:
+                        case RadiusComponentTypes.BrabeRenRadiusStartEndRadiusComponent:
                             // The same rule applies here: RadiusComponentType must match the
                             // runtime class or the cast throws.
                             BrabeRenRadiusStartEndRadiusComponentRadiusComponent oBrabeRenRadiusStartEndRadiusComponentRadiusComponent = (BrabeRenRadiusStartEndRadiusComponentRadiusComponent)SourceComponent;
@@ -506,7 +506,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
                     break;
             }
 
-            if (SourceModel.Type == EdmlModelTypes.GenericType)
+            if (SourceModel.Type == ModelTypes.SimpleModel)
             {
                 SimpleModel oModel = (SimpleModel)SourceModel;
                 UpdateEDMLGenericModel(ref oModel, PropertyName, Value);
@@ -544,7 +544,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
 
             // The type is checked after a possible conversion, so standard-only fields go to the
             // converted object.
-            if (SourceProperty.Type == PropertyTypes.StandardType)
+            if (SourceProperty.Type == PropertyTypes.StandardProperty)
             {
                 StandardProperty oProperty = (StandardProperty)SourceProperty;
                 UpdateEDMLStandardProperty(ref oProperty, PropertyName, Value);
@@ -599,7 +599,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
                     UpdateEDMLSetValue(ref oSetValue, PropertyName, Value);
                     SourceValue = oSetValue;
                     break;
-                case ValueTypes.NewInstanceValue:
+                case ValueTypes.NewInstance:
                     NewInstanceValue oNewInstanceValue = (NewInstanceValue)SourceValue;
                     UpdateEDMLNewInstanceValue(ref oNewInstanceValue, PropertyName, Value);
                     SourceValue = oNewInstanceValue;
@@ -625,7 +625,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
             switch (PropertyName)
             {
                 case "TargetElement":
-                    SourceValue.TargetElement = Value.ToString();
+                    SourceValue.Model = Value.ToString();
                     break;
             }
         }
@@ -794,7 +794,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
 
         private void UpdateSourceElements(AModel SourceModel, AEDMLElement OldElement, AEDMLElement NewElement)
         {
-            if (SourceModel.Type == EdmlModelTypes.GenericType)
+            if (SourceModel.Type == ModelTypes.SimpleModel)
             {
                 UpdateSourceElements((SimpleModel)SourceModel, OldElement, NewElement);
             }
@@ -831,9 +831,9 @@ namespace ZALDETIA.EDMLDesigner.Controls
             // slots here.
             switch (SourceProperty.Type)
             {
-                case PropertyTypes.StandardType:
+                case PropertyTypes.StandardProperty:
                     UpdateSourceElements((StandardProperty)SourceProperty, OldElement, NewElement); break;
-                case PropertyTypes.CustomBehaviorType:
+                case PropertyTypes.CustomProperty:
                     UpdateSourceElements((CustomProperty)SourceProperty, OldElement, NewElement); break;
             }
         }
@@ -888,14 +888,14 @@ namespace ZALDETIA.EDMLDesigner.Controls
 
         private void UpdateSourceElements(PropertyBindingValue SourceValue, AEDMLElement OldElement, AEDMLElement NewElement)
         {
-            if (SourceValue.TargetProperty != null)
+            if (SourceValue.Property != null)
             {
-                if (SourceValue.TargetProperty == OldElement)
+                if (SourceValue.Property == OldElement)
                 {
-                    SourceValue.TargetProperty = (AProperty)NewElement;
+                    SourceValue.Property = (AProperty)NewElement;
                     OnElementTypeChanged(OldElement, NewElement);
                 }
-                UpdateSourceElements(SourceValue.TargetProperty, OldElement, NewElement);
+                UpdateSourceElements(SourceValue.Property, OldElement, NewElement);
             }
 
         }
@@ -915,7 +915,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
 
         private void UpdateSourceElements(AMutator SourceMutator, AEDMLElement OldElement, AEDMLElement NewElement)
         {
-            if (SourceMutator.Type == MutatorTypes.Property)
+            if (SourceMutator.Type == MutatorTypes.PropertyMutator)
             {
                 UpdateSourceElements((PropertyMutator)SourceMutator, OldElement, NewElement);
             }
@@ -984,11 +984,11 @@ namespace ZALDETIA.EDMLDesigner.Controls
 
             switch (SourceLineComponent.LineComponentType)
             {
-                case LineComponentTypes.StartPointEndPointLineComponent:
+                case LineComponentTypes.StartPointEndPoint:
                     UpdateSourceElements((StartPointEndPointLineComponent)SourceLineComponent, OldElement, NewElement); break;
-                case LineComponentTypes.StartPointLengthAngleLineComponent:
+                case LineComponentTypes.StartPointLengthAngle:
                     UpdateSourceElements((StartPointLengthAngleLineComponent)SourceLineComponent, OldElement, NewElement); break;
-                case LineComponentTypes.LastPointLengthAngleLineComponent:
+                case LineComponentTypes.LastPointLengthAngle:
                     UpdateSourceElements((LastPointLengthAngleLineComponent)SourceLineComponent, OldElement, NewElement); break;
             }
         }
@@ -1072,7 +1072,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
         {
             switch (SourceRadiusComponent.RadiusComponentType)
             {
-                case RadiusComponentTypes.BrabeRenRadiusStartEndRadiusComponentRadiusComponent:
+                case RadiusComponentTypes.BrabeRenRadiusStartEndRadiusComponent:
                     UpdateSourceElements((BrabeRenRadiusStartEndRadiusComponentRadiusComponent)SourceRadiusComponent, OldElement, NewElement); break;
             }
         }
@@ -1178,14 +1178,14 @@ namespace ZALDETIA.EDMLDesigner.Controls
                     oEditGroup.EntryFields.Add(new EntryFieldControl("ValueType", ((AProperty)SourceElement).ValueType, ComboBoxStyle.DropDown, "", "", ZALDETIA.EDMLCore.CoreRoutines.GetAllStandardTypeNames()));
                     switch (((AProperty)SourceElement).Type)
                     {
-                        case PropertyTypes.StandardType:
+                        case PropertyTypes.StandardProperty:
                             oEditGroup.EntryFields.Add(new EntryFieldControl("FieldName", ((StandardProperty)SourceElement).FieldName, ComboBoxStyle.Simple, "", ""));
                             if (((StandardProperty)SourceElement).DefaultValue != null)
                             {
                                 oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((StandardProperty)SourceElement).DefaultValue, "Default Value"));
                             }
                             break;
-                        case PropertyTypes.CustomBehaviorType:
+                        case PropertyTypes.CustomProperty:
                             if (((CustomProperty)SourceElement).GetValue != null)
                             {
                                 oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((CustomProperty)SourceElement).GetValue, "Get Value"));
@@ -1208,10 +1208,10 @@ namespace ZALDETIA.EDMLDesigner.Controls
                             oEditGroup.EntryFields.Add(new EntryFieldControl("ValueType", ((StaticValue)SourceElement).ValueType, ComboBoxStyle.DropDown, "", "", ZALDETIA.EDMLCore.CoreRoutines.GetAllStandardTypeNames()));
                             break;
                         case ValueTypes.PropertyBinding:
-                            oEditGroup.EntryFields.Add(new EntryFieldControl("TargetElement", ((PropertyBindingValue)SourceElement).TargetElement, ComboBoxStyle.DropDown, "", "", new string[] { "[CURRENT]" }));
-                            oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((PropertyBindingValue)SourceElement).TargetProperty, "Target Property"));
+                            oEditGroup.EntryFields.Add(new EntryFieldControl("TargetElement", ((PropertyBindingValue)SourceElement).Model, ComboBoxStyle.DropDown, "", "", new string[] { "[CURRENT]" }));
+                            oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((PropertyBindingValue)SourceElement).Property, "Target Property"));
                             break;
-                        case ValueTypes.NewInstanceValue:
+                        case ValueTypes.NewInstance:
                             oEditGroup.EntryFields.Add(new EntryFieldControl("ValueType", ((NewInstanceValue)SourceElement).ValueType, ComboBoxStyle.DropDown, "", "", ZALDETIA.EDMLCore.CoreRoutines.GetAllStandardTypeNames()));
                             break;
                         case ValueTypes.SetValue:
@@ -1230,7 +1230,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
                     }
                     break;
                 case EDMLElementTypes.Mutator:
-                    if (((AMutator)SourceElement).Type == MutatorTypes.Property)
+                    if (((AMutator)SourceElement).Type == MutatorTypes.PropertyMutator)
                     {
                         oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((PropertyMutator)SourceElement).TargetProperty, "Target Property"));
                         oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((PropertyMutator)SourceElement).MutationValue, "Value"));
@@ -1243,16 +1243,16 @@ namespace ZALDETIA.EDMLDesigner.Controls
                         case ComponentTypes.LineComponent:
                             switch (((ALineComponent)SourceElement).LineComponentType)
                             {
-                                case LineComponentTypes.StartPointEndPointLineComponent:
+                                case LineComponentTypes.StartPointEndPoint:
                                     oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((StartPointEndPointLineComponent)SourceElement).StartPoint, "Start Point"));
                                     oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((StartPointEndPointLineComponent)SourceElement).EndPoint, "End Point"));
                                     break;
-                                case LineComponentTypes.StartPointLengthAngleLineComponent:
+                                case LineComponentTypes.StartPointLengthAngle:
                                     oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((StartPointLengthAngleLineComponent)SourceElement).StartPoint, "Start Point"));
                                     oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((StartPointLengthAngleLineComponent)SourceElement).Length, "Length"));
                                     oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((StartPointLengthAngleLineComponent)SourceElement).Angle, "Angle"));
                                     break;
-                                case LineComponentTypes.LastPointLengthAngleLineComponent:
+                                case LineComponentTypes.LastPointLengthAngle:
                                     oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((LastPointLengthAngleLineComponent)SourceElement).Length, "Length"));
                                     oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((LastPointLengthAngleLineComponent)SourceElement).Angle, "Angle"));
                                     break;
@@ -1261,7 +1261,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
                         case ComponentTypes.RadiusComponent:
                             switch (((ARadiusComponent)SourceElement).RadiusComponentType)
                             {
-                                case RadiusComponentTypes.BrabeRenRadiusStartEndRadiusComponentRadiusComponent:
+                                case RadiusComponentTypes.BrabeRenRadiusStartEndRadiusComponent:
                                     oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((BrabeRenRadiusStartEndRadiusComponentRadiusComponent)SourceElement).BrabeRen, "Center Point"));
                                     oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((BrabeRenRadiusStartEndRadiusComponentRadiusComponent)SourceElement).Radius, "Radius"));
                                     oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((BrabeRenRadiusStartEndRadiusComponentRadiusComponent)SourceElement).StartAngle, "Start Angle"));

@@ -10,21 +10,6 @@ namespace ZALDETIA.EDMLCore
     /// </summary>
     public abstract class AEDMLElement : IEDMLElement, ICopyable, IDeepCopyable, IDeepClonable, ICloneable, INotifyPropertyChanged
     {
-        /// <summary>The element kinds, as the elements name them through their base.</summary>
-        public enum EDMLElementTypes
-        {
-            NotSpecified,
-            Property,
-            Value,
-            Mutator,
-            Component,
-            Point,
-            Model,
-            FormulaVariable,
-            Scene,
-            ConnectionPoint
-        }
-
         public event PropertyChangedEventHandler PropertyChanged;
 
         public Guid UniqueID { get; protected internal set; } = Guid.NewGuid();
@@ -32,11 +17,6 @@ namespace ZALDETIA.EDMLCore
         public virtual EDMLElementTypes EDMLElementType
         {
             get { return EDMLElementTypes.NotSpecified; }
-        }
-
-        ZALDETIA.EDMLCore.EDMLElementTypes IEDMLElement.EDMLElementType
-        {
-            get { return (ZALDETIA.EDMLCore.EDMLElementTypes)EDMLElementType; }
         }
 
         protected virtual void OnPropertyChanged(string PropertyName)

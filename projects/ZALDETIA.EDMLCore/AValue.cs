@@ -28,6 +28,15 @@ namespace ZALDETIA.EDMLCore.Elements.Value
                         case ValueTypes.PropertyBinding:
                             oValue = new PropertyBindingValue();
                             break;
+                        case ValueTypes.Formula:
+                            oValue = new FormulaValue();
+                            break;
+                        case ValueTypes.SetValue:
+                            oValue = new SetValue();
+                            break;
+                        case ValueTypes.NewInstance:
+                            oValue = new NewInstanceValue();
+                            break;
                     }
                     if (oValue != null)
                         oValue.LoadFromEDML((XmlElement)SourceNode.FirstChild);
@@ -41,6 +50,36 @@ namespace ZALDETIA.EDMLCore.Elements.Value
         }
 
         public abstract ValueTypes Type { get; }
+
+        /// <summary>
+        /// A new value of the given kind in this one's place (same unique ID and value type), its
+        /// own content reset; null for a kind that has no class.
+        /// </summary>
+        public AValue ConvertType(ValueTypes NewType)
+        {
+            AValue NewValue = null;
+            switch (NewType)
+            {
+                case ValueTypes.StaticValue:
+                    NewValue = new StaticValue("", GetValueType());
+                    break;
+                case ValueTypes.PropertyBinding:
+                    NewValue = new PropertyBindingValue();
+                    break;
+                case ValueTypes.Formula:
+                    NewValue = new FormulaValue("", GetValueType());
+                    break;
+                case ValueTypes.SetValue:
+                    NewValue = new SetValue(GetValueType());
+                    break;
+                case ValueTypes.NewInstance:
+                    NewValue = new NewInstanceValue(GetValueType());
+                    break;
+            }
+            if (NewValue != null)
+                NewValue.UniqueID = this.UniqueID;
+            return NewValue;
+        }
 
         public override EDMLElementTypes EDMLElementType
         {

@@ -8,6 +8,7 @@ using ZALDETIA.EDMLCore.Elements.Model;
 using ZALDETIA.EDMLCore.Elements.Point;
 using ZALDETIA.EDMLCore.Elements.Property;
 using ZALDETIA.EDMLCore.Elements.Value;
+using ZALDETIA.EDMLCore.Elements.Value.FormulaVariable;
 using Xunit;
 
 namespace ZALDETIA.EDMLCore.Tests
@@ -62,7 +63,7 @@ namespace ZALDETIA.EDMLCore.Tests
 
             Assert.Empty(results.Errors);
             Assert.Equal("Sill", ((SimpleModel)model).ID);
-            Assert.Equal(AEDMLElement.EDMLElementTypes.Model, model.EDMLElementType);
+            Assert.Equal(EDMLElementTypes.Model, model.EDMLElementType);
 
             CompilerParameters broken = new CompilerParameters { OutputAssembly = output + ".2.dll" };
             Assert.Null(CoreRoutines.CompileEDMLModel("namespace EDMLClasses { public class Sill : Missing { } }", "Sill", broken, out results));
@@ -78,6 +79,30 @@ namespace ZALDETIA.EDMLCore.Tests
             message = "";
             Assert.False(new PropertyBindingValue().IsElementValid(ref message));
             Assert.Contains("A property binding needs the property it is bound to.", message);
+        }
+
+        [Fact]
+        public void AFormulaValueReadBackFromItsEDMLDeclaresItsVariablesBeforeItsFormula()
+        {
+            FormulaValue formula = new FormulaValue("w * 2", "Double");
+            formula.Variables.Add(new StandardFormulaVariable("w", new StaticValue("21", "Double")));
+            XmlDocument document = new XmlDocument();
+            document.AppendChild(formula.GenerateEDML(document, document));
+
+            FormulaValue loaded = Assert.IsType<FormulaValue>(AValue.GetFromEDML(document.DocumentElement));
+            CSharpCodeProvider provider = new CSharpCodeProvider();
+            StringWriter code = new StringWriter();
+            foreach (System.CodeDom.CodeStatement statement in loaded.GeneratePreStatements())
+                provider.GenerateCodeFromStatement(statement, code, null);
+            provider.GenerateCodeFromExpression(loaded.GenerateExpression(), code, null);
+
+            Assert.Equal("double w = 21D;\r\ndouble.Parse((w * 2).ToString())", code.ToString().Replace(System.Environment.NewLine, "\r\n"));
+            AValue converted = loaded.ConvertType(ValueTypes.SetValue);
+            Assert.Equal(loaded.UniqueID, converted.UniqueID);
+            Assert.Equal("Double", converted.GetValueType());
+            string message = "";
+            Assert.False(new FormulaValue("", "Double").IsElementValid(ref message));
+            Assert.Contains("A formula needs to be specified for a formula value.", message);
         }
     }
 }

@@ -4,7 +4,6 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 using ZALDETIA.EDMLDesigner.Controls.EDMLRenderControl;
-using ZALDETIA.EDMLDesigner.Controls.NumericControls;
 using ZALDETIA.EDMLCore.Elements.Component;
 using ZALDETIA.EDMLCore.Elements.Point;
 using ZALDETIA.EDMLCore.Elements.Value;
@@ -302,7 +301,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
             switch (NewComponentType)
             {
                 case NewComponentTypes.StartPointEndPointLine:
-                    oNewComponent = new LineComponent.StartPointEndPointLineComponent(
+                    oNewComponent = new ZALDETIA.EDMLCore.Elements.Component.LineComponent.StartPointEndPointLineComponent(
                         new TwoDimensionalPoint(
                             new StaticValue(oVirtualComponent.StartPoint.X.ToString(), "Single"),
                             new StaticValue(oVirtualComponent.StartPoint.Y.ToString(), "Single")),
@@ -317,7 +316,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
                     // Length and angle are derived from the two points. The end point itself is
                     // not passed to the new component.
                     oVector.GenerateFromStartPointEndPoint(oVirtualComponent.StartPoint, oVirtualComponent.EndPoint);
-                    oNewComponent = new LineComponent.StartPointLengthAngleLineComponent(                        
+                    oNewComponent = new ZALDETIA.EDMLCore.Elements.Component.LineComponent.StartPointLengthAngleLineComponent(                        
                         new TwoDimensionalPoint(
                             new StaticValue(oVirtualComponent.StartPoint.X.ToString(), "Single"),
                             new StaticValue(oVirtualComponent.StartPoint.Y.ToString(), "Single")),
@@ -330,7 +329,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
                     oLastVector.GenerateFromStartPointEndPoint(oVirtualComponent.StartPoint, oVirtualComponent.EndPoint);
                     // No start point is passed for this type. Only the length and angle derived
                     // from the two points are kept.
-                    oNewComponent = new LineComponent.LastPointLengthAngleLineComponent(
+                    oNewComponent = new ZALDETIA.EDMLCore.Elements.Component.LineComponent.LastPointLengthAngleLineComponent(
                         new StaticValue(oLastVector.Magnitude.ToString(), "Double"),    // Length
                         new StaticValue(oLastVector.Direction.ToString(), "Double")); // Angle
                     break;

@@ -87,7 +87,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
 
                 // Only a static angle is shown. Any other value type, or null, leaves the box's
                 // current text in place.
-                if (this.SourceModelDetail.RotationalAngle != null && this.SourceModelDetail.RotationalAngle.Type == ValueTypes.Static)
+                if (this.SourceModelDetail.RotationalAngle != null && this.SourceModelDetail.RotationalAngle.Type == ValueTypes.StaticValue)
                 {
                     this.tbxRotationalAngle.Text = ((StaticValue)this.SourceModelDetail.RotationalAngle).Value;
                 }

@@ -1,6 +1,6 @@
 namespace EDMLDesigner.Controls.Properties
 {
-    /// <summary>The images of this assembly: the edit components form's save, cancel, delete and edit buttons (blank placeholders).</summary>
+    /// <summary>The images of this assembly: the edit components form's save, cancel, delete and edit buttons and the model controls' add buttons (blank placeholders).</summary>
     internal class Resources
     {
         private static global::System.Resources.ResourceManager resourceMan;
@@ -28,6 +28,11 @@ namespace EDMLDesigner.Controls.Properties
         internal static global::System.Drawing.Bitmap XPDelete
         {
             get { return (global::System.Drawing.Bitmap)ResourceManager.GetObject("XPDelete"); }
+        }
+
+        internal static global::System.Drawing.Bitmap XPNew
+        {
+            get { return (global::System.Drawing.Bitmap)ResourceManager.GetObject("XPNew"); }
         }
 
         internal static global::System.Drawing.Bitmap XPEdit

@@ -524,11 +524,11 @@ namespace ZALDETIA.EDMLCore.Elements.Model
         #endregion
 
         #region Object Management Methods
-        public override AEDMLElement.EDMLElementTypes EDMLElementType
+        public override EDMLElementTypes EDMLElementType
         {
             get
             {
-                return (AEDMLElement.EDMLElementTypes.Model);
+                return (EDMLElementTypes.Model);
             }
         }
 

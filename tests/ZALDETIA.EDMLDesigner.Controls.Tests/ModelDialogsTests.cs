@@ -1,0 +1,112 @@
+using System.Drawing;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using ZALDETIA.EDMLCore;
+using ZALDETIA.EDMLCore.Elements.Component.LineComponent;
+using ZALDETIA.EDMLCore.Elements.Model;
+using ZALDETIA.EDMLCore.Elements.Property;
+using ZALDETIA.EDMLCore.Elements.Value;
+using ZALDETIA.EDMLDesigner.Controls.EDMLRenderControl;
+using ZALDETIA.EDMLDesigner.Controls.Forms;
+using ZALDETIA.EDMLDesigner.Controls.GenericDEC;
+using ZALDETIA.EDMLDesigner.Controls.MoleculeControls;
+using ZALDETIA.EDMLDesigner.Controls.TritaryElementControls;
+using Xunit;
+
+namespace ZALDETIA.EDMLDesigner.Controls.Tests
+{
+    /// <summary>The model control's dialogs, opened as the model control opens them.</summary>
+    public class ModelDialogsTests
+    {
+        private static T Find<T>(Control parent, string name) where T : Control
+        {
+            return (T)parent.Controls.Find(name, true).Single();
+        }
+
+        private static void Raise(Control control, string method, System.EventArgs e)
+        {
+            typeof(Control).GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(control, new object[] { e });
+        }
+
+        private static void Click(Control control, PointF at)
+        {
+            MouseEventArgs e = new MouseEventArgs(MouseButtons.Left, 1, (int)at.X, (int)at.Y, 0);
+            Raise(control, "OnMouseDown", e);
+            Raise(control, "OnMouseUp", e);
+        }
+
+        [Fact]
+        public void AStartAndEndPointLineIsDrawnWithTwoClicks()
+        {
+            AddComponentForm form = new AddComponentForm();
+            form.NewComponentType = AddComponentControl.NewComponentTypes.StartPointEndPointLine;
+            form.Show();
+            ComponentRenderControl renderer = Find<ComponentRenderControl>(form, "oComponentRenderer");
+            Button add = Find<Button>(form, "btnAdd");
+            Assert.False(add.Enabled);
+
+            Click(renderer, new PointF(10, renderer.Height - 20));
+            Assert.Null(form.NewComponent);
+            Click(renderer, new PointF(40, renderer.Height - 60));
+
+            StartPointEndPointLineComponent line = Assert.IsType<StartPointEndPointLineComponent>(form.NewComponent);
+            Assert.Equal("10", line.StartPoint.X.GetValue());
+            Assert.Equal("20", line.StartPoint.Y.GetValue());
+            Assert.Equal("40", line.EndPoint.X.GetValue());
+            Assert.Equal("60", line.EndPoint.Y.GetValue());
+            Assert.Single(form.RenderComponents);
+            Assert.True(add.Enabled);
+            add.PerformClick();
+            Assert.Equal(DialogResult.OK, form.DialogResult);
+            form.Dispose();
+        }
+
+        [Fact]
+        public void APropertysIDIsEditedOnItsCopyInTheMoleculeView()
+        {
+            StandardProperty width = new StandardProperty("Width", "Double", "m_Width", new StaticValue("36", "Double"));
+            AdvancedGraphicalEditPropertyDetailsForm form = new AdvancedGraphicalEditPropertyDetailsForm();
+            form.SourceProperties.Add(new System.Collections.Generic.KeyValuePair<AEDMLElement, AEDMLElement>(width, (AEDMLElement)width.DeepClone()));
+            form.Show();
+
+            MoleculeRenderControl molecule = Find<MoleculeRenderControl>(form, "oMoleculeRenderControl");
+            Assert.Equal("Width", molecule.Atoms.Single().Electrons.First().BondedLabel.Text.Split(':').Last().Trim());
+            Click(molecule, molecule.Atoms.Single().Location);
+            Assert.Single(molecule.SelectedAtoms);
+
+            EntryFieldControl id = Find<EntryFieldGroupControl>(form, "oEntryFieldTest").EntryFieldGroups.Single().EntryFields.Single(f => f.ID == "ID");
+            ComboBox value = Find<ComboBox>(id, "cbxValue");
+            value.Text = "Depth";
+            Raise(value, "OnKeyDown", new KeyEventArgs(Keys.Enter));
+
+            Assert.Equal("Depth", ((AProperty)form.SourceProperties.Single().Value).ID);
+            Assert.Equal("Width", width.ID);
+            form.Dispose();
+        }
+
+        [Fact]
+        public void AChildModelTakesTheModelAndIDChosenInItsForm()
+        {
+            SimpleModel sill = new SimpleModel { ID = "Sill", BackendID = 1 };
+            SimpleModel jamb = new SimpleModel { ID = "Jamb", BackendID = 2 };
+            ComplexModelChildModelDetail child = new ComplexModelChildModelDetail { Model = sill, ModelID = "Sill", ChildID = "SillModel" };
+            EditComplexModelChildModelDetailForm form = new EditComplexModelChildModelDetailForm();
+            form.ModelOptions.Add(sill);
+            form.ModelOptions.Add(jamb);
+            form.SourceModelDetail = child;
+            form.Show();
+
+            ListBox models = Find<ModelItemListControl>(form, "oModelListControl").Controls.OfType<ListBox>().Single();
+            Assert.Same(sill, models.SelectedItem);
+            models.SelectedItem = jamb;
+            Find<TextBox>(form, "tbxChildID").Text = "JambModel";
+
+            Assert.Same(jamb, child.Model);
+            Assert.Equal("Jamb", child.ModelID);
+            Assert.Equal(2, child.ModelBackendID);
+            Assert.Equal("JambModel", child.ChildID);
+            form.Dispose();
+        }
+    }
+}
