@@ -1637,7 +1637,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             window.Initialize(aRuleIsSelected, theSelectedRuleIsASingleRule);
 
             // Show modally.
-            window.Owner = Window.GetWindow(this);
+            window.Owner = System.Windows.Window.GetWindow(this);
             window.WindowStartupLocation = window.Owner != null ? WindowStartupLocation.CenterOwner : WindowStartupLocation.CenterScreen;
             bool? result = window.ShowDialog();
             if (result == true)
@@ -1669,7 +1669,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             {
                 this.Opacity = 0.5;
                 var progressDialog = new ProgressDialog();
-                progressDialog.Owner = Window.GetWindow(this);
+                progressDialog.Owner = System.Windows.Window.GetWindow(this);
                 progressDialog.DialogText = Strings.CheckingForErrors;
                 DoWorkEventHandler dwh = CheckForAndSetErrors;
                 progressDialog.RunInDialogMode = true;
@@ -1769,7 +1769,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             }
             else
             {
-                Window hostWindow = Window.GetWindow(this);
+                System.Windows.Window hostWindow = System.Windows.Window.GetWindow(this);
                 if (hostWindow == null)
                 {
                     return null;

@@ -43,3 +43,4 @@ namespace ZALDETIA.RuleBuilder.Core { }
 namespace ZALDETIA.CommonUI.Windows.Forms { }
 namespace WeltaRiaEditor.EditorClassLibrary.BOM { }
 namespace WeltaRiaEditor.RuleBuilder.UI.Core.Base { }
+namespace PKToolsApplicationObject { }

@@ -55,6 +55,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI
 
         public DoWorkEventHandler DialogModeWorkHandler { get; set; }
 
+        /// <summary>The argument the work handler is handed.</summary>
+        public object DialogModeArgument { get; set; }
+
         /// <summary>The work's result when it ended.</summary>
         public object Result { get; private set; }
 
@@ -87,7 +90,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                 }
                 DialogResult = e.Error == null && !e.Cancelled;
             };
-            m_oWorker.RunWorkerAsync();
+            m_oWorker.RunWorkerAsync(DialogModeArgument);
         }
     }
 }
