@@ -1123,7 +1123,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                         }
 
                         //This is to allow us to group the filters on the back-end
-                        conditionTargetFilterRule.Action = SRActions.X;
+                        conditionTargetFilterRule.Action = SRActions.ConditionTargetFilter;
 
                         // The order is held in a float, so a decimal RuleOrder is narrowed here
                         // and may lose precision.
@@ -1145,7 +1145,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                         // guard adds each rule to the AND list only once.
                         if (!andedList.Contains(standardCondition))
                         {
-                            standardCondition.Action = SRActions.Add;
+                            standardCondition.Action = SRActions.And;
                             andedList.Add(standardCondition);
                         }
                     }
@@ -1163,7 +1163,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                         // owned by the OR branch.
                         andedList = new SimpleRuleList();//create a new SimpleRuleList
 
-                        standardCondition.Action = SRActions.OR;
+                        standardCondition.Action = SRActions.Or;
                         orList.Add(standardCondition);
 
                         // The next block starts with a new rule and a cleared source flag.
@@ -1188,7 +1188,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
             // The root carries the AND rules of the last block and all earlier OR branches. It
             // takes NotSet, unlike the Add and OR tags its children carry.
-            standardCondition.Action = SRActions.NotSet;
+            standardCondition.Action = SRActions.None;
             standardCondition.OrRules = orList;
             standardCondition.AndedRules = andedList;
 
