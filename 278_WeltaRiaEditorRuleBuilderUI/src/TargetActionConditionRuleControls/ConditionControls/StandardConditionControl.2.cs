@@ -45,7 +45,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             irRow.Cells["Value"].ValueType = typeof(string);
 
             irRow.Cells["Field"].Value = Strings.LookRow;
-            irRow.Cells["Field"].AuxValue = base.GetFieldAuxValue("Window", NODENAME_LOOKROW, "", "");
+            irRow.Cells["Field"].AuxValue = GetFieldAuxValue("Window", NODENAME_LOOKROW, "", "");
 
             SetupRelationshipColumn(irRow, AllowedRelationships.EqualOnly, sourceRule.ConditionTypes.LookRowCondition);
 
@@ -107,7 +107,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             irRow.Cells["Value"].ValueType = typeof(string);
 
             irRow.Cells["Field"].Value = FieldName;
-            irRow.Cells["Field"].AuxValue = base.GetFieldAuxValue("Window", "SubUnitName", "", "");
+            irRow.Cells["Field"].AuxValue = GetFieldAuxValue("Window", "SubUnitName", "", "");
 
             SetupRelationshipColumn(irRow, AllowedRelationships.EqualNotEqualLikeNotLike, SourceRule.ConditionTypes.SubUnitNameCondition);
             // For a quote search with Like or NotLike, the value is the rule's search string (a
@@ -154,7 +154,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             irRow.Cells["Field"].Value = Strings.CustomSizing;
 
             SelectNewCondition(irRow);
-            irRow.Cells["Field"].AuxValue = base.GetFieldAuxValue("Window", "CustomSizing", "", "");
+            irRow.Cells["Field"].AuxValue = GetFieldAuxValue("Window", "CustomSizing", "", "");
 
             SetupRelationshipColumn(irRow, AllowedRelationships.EqualOnly, SourceRule.ConditionTypes.CustomSizingCondition);
 
@@ -209,7 +209,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             SelectNewCondition(irRow);
 
             irRow.Cells["Field"].Value = Strings.WindowLocation;
-            irRow.Cells["Field"].AuxValue = base.GetFieldAuxValue("Window", "WindowLocation", "", "");
+            irRow.Cells["Field"].AuxValue = GetFieldAuxValue("Window", "WindowLocation", "", "");
 
             SetupRelationshipColumn(irRow, AllowedRelationships.EqualOnly, SourceRule.ConditionTypes.WindowLocationCondition);
 
@@ -277,7 +277,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
             irRow.Cells["Field"].Value = Strings.ShapeType;
             // Window set rows point the aux value at the WindowSet node instead of Window.
-            irRow.Cells["Field"].AuxValue = base.GetFieldAuxValue(isWindowSet ? "WindowSet" : "Window" , "ShapeType", "", "");
+            irRow.Cells["Field"].AuxValue = GetFieldAuxValue(isWindowSet ? "WindowSet" : "Window" , "ShapeType", "", "");
 
             SetupRelationshipColumn(irRow, AllowedRelationships.EqualNotEqualLikeNotLike, SourceRule.ConditionTypes.ShapeGroupCondition);
 
@@ -376,7 +376,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             // SortedStringList.
             irRow.Tag = Strings.Mull + "\\" + Strings.MullOption + RuleContructDelimiter + Convert.ToInt32(RuleLookupColumnTypes.SortedStringList).ToString();
             irRow.Cells["Field"].Value = Strings.MullOption;
-            irRow.Cells["Field"].AuxValue = base.GetFieldAuxValue("Mull", "MullOption", string.Empty, string.Empty);
+            irRow.Cells["Field"].AuxValue = GetFieldAuxValue("Mull", "MullOption", string.Empty, string.Empty);
 
             //Visibility-specific controls
             if (m_bSetVisibilityColumnData)
@@ -434,7 +434,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             // the tag depends on this number to know how to treat the value.
             irRow.Tag = TreePath + RuleContructDelimiter + Convert.ToInt32(ColumnType).ToString();
             irRow.Cells["Field"].Value = FieldDisplayName;
-            irRow.Cells["Field"].AuxValue = base.GetFieldAuxValue(Node1, Node2, string.Empty, string.Empty);
+            irRow.Cells["Field"].AuxValue = GetFieldAuxValue(Node1, Node2, string.Empty, string.Empty);
 
             //Visibility-specific controls
             if (m_bSetVisibilityColumnData)
@@ -468,7 +468,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
             irRow.Tag = TreePath + RuleContructDelimiter + Convert.ToInt32(ColumnType).ToString();
             irRow.Cells["Field"].Value = FieldDisplayName;
-            irRow.Cells["Field"].AuxValue = base.GetFieldAuxValue(Node1, Node2, string.Empty, string.Empty);
+            irRow.Cells["Field"].AuxValue = GetFieldAuxValue(Node1, Node2, string.Empty, string.Empty);
 
             //Visibility-specific controls
             if (m_bSetVisibilityColumnData)
@@ -502,7 +502,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
             irRow.Tag = TreePath + RuleContructDelimiter + Convert.ToInt32(ColumnType).ToString();
             irRow.Cells["Field"].Value = FieldDisplayName;
-            irRow.Cells["Field"].AuxValue = base.GetFieldAuxValue(Node1, Node2, string.Empty, string.Empty);
+            irRow.Cells["Field"].AuxValue = GetFieldAuxValue(Node1, Node2, string.Empty, string.Empty);
 
             //Visibility-specific controls
             if (m_bSetVisibilityColumnData)
@@ -530,7 +530,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             SelectNewCondition(irRow);
 
             irRow.Cells["Field"].Value = Strings.QuoteEffectiveDate;
-            irRow.Cells["Field"].AuxValue = base.GetFieldAuxValue("QuoteHeader", "QuoteEffectiveDate", "", "");
+            irRow.Cells["Field"].AuxValue = GetFieldAuxValue("QuoteHeader", "QuoteEffectiveDate", "", "");
 
             SetupRelationshipColumn(irRow, AllowedRelationships.NumericalExceptModulus, SourceRule.ConditionTypes.QuoteEffectiveDateCondition);
 
@@ -575,7 +575,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             irRow.Cells["Value"].ValueType = typeof(string);
 
             irRow.Cells["Field"].Value = Strings.Client;
-            irRow.Cells["Field"].AuxValue = base.GetFieldAuxValue("QuoteHeader", "QuoteClient", "Client", "");
+            irRow.Cells["Field"].AuxValue = GetFieldAuxValue("QuoteHeader", "QuoteClient", "Client", "");
 
             SetupRelationshipColumn(irRow, AllowedRelationships.EqualOrNotEqual, SourceRule.ConditionTypes.ClientCondition);
 
@@ -810,7 +810,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             SelectNewCondition(irRow);
 
             irRow.Cells["Field"].Value = Strings.AvailableProductGroup;
-            irRow.Cells["Field"].AuxValue = base.GetFieldAuxValue("QuoteHeader", "AvailableProductGroup", "", "");
+            irRow.Cells["Field"].AuxValue = GetFieldAuxValue("QuoteHeader", "AvailableProductGroup", "", "");
 
             SetupRelationshipColumn(irRow, AllowedRelationships.EqualOrNotEqual, SourceRule.ConditionTypes.ProductGroupCondition);
 

@@ -31,8 +31,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
         /// </summary>
         private string GetFieldAuxValue(string sNode1,
                                         string sNode2,
-                                        string sNode3,
-                                        string sNode4)
+                                        string sNode3 = "",
+                                        string sNode4 = "")
         {
             //create a string that can be used to retrieve the treenode path from the condition after the rule has been modified
             string sOptionNode = "";

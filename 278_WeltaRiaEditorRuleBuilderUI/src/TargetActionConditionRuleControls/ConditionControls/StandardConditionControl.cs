@@ -130,13 +130,13 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             #endregion
 
             #region Window Location Options dropdown
-            this.oAvailableWindowLocationOptions.Items.Add((int)WindowLocationTypes.None, PKToolsBusinessLogic.Strings.StandardWindowLocations_Standard);
-            this.oAvailableWindowLocationOptions.Items.Add((int)WindowLocationTypes.LeftFlank, PKToolsBusinessLogic.Strings.StandardWindowLocations_LeftFlank);
-            this.oAvailableWindowLocationOptions.Items.Add((int)WindowLocationTypes.LeftCenter, PKToolsBusinessLogic.Strings.StandardWindowLocations_LeftCenter);
-            this.oAvailableWindowLocationOptions.Items.Add((int)WindowLocationTypes.Center, PKToolsBusinessLogic.Strings.StandardWindowLocations_Center);
-            this.oAvailableWindowLocationOptions.Items.Add((int)WindowLocationTypes.RightCenter, PKToolsBusinessLogic.Strings.StandardWindowLocations_RightCenter);
-            this.oAvailableWindowLocationOptions.Items.Add((int)WindowLocationTypes.RightFlank, PKToolsBusinessLogic.Strings.StandardWindowLocations_RightFlank);
-            this.oAvailableWindowLocationOptions.Items.Add((int)WindowLocationTypes.Top, PKToolsBusinessLogic.Strings.StandardWindowLocations_Top);
+            this.oAvailableWindowLocationOptions.Items.Add((int)StandardWindowLocations.Standard, PKToolsBusinessLogic.Strings.StandardWindowLocations_Standard);
+            this.oAvailableWindowLocationOptions.Items.Add((int)StandardWindowLocations.LeftFlank, PKToolsBusinessLogic.Strings.StandardWindowLocations_LeftFlank);
+            this.oAvailableWindowLocationOptions.Items.Add((int)StandardWindowLocations.LeftCenter, PKToolsBusinessLogic.Strings.StandardWindowLocations_LeftCenter);
+            this.oAvailableWindowLocationOptions.Items.Add((int)StandardWindowLocations.Center, PKToolsBusinessLogic.Strings.StandardWindowLocations_Center);
+            this.oAvailableWindowLocationOptions.Items.Add((int)StandardWindowLocations.RightCenter, PKToolsBusinessLogic.Strings.StandardWindowLocations_RightCenter);
+            this.oAvailableWindowLocationOptions.Items.Add((int)StandardWindowLocations.RightFlank, PKToolsBusinessLogic.Strings.StandardWindowLocations_RightFlank);
+            this.oAvailableWindowLocationOptions.Items.Add((int)StandardWindowLocations.Top, PKToolsBusinessLogic.Strings.StandardWindowLocations_Top);
             #endregion
 
             #region LookRow Options dropdown
@@ -148,9 +148,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             #endregion
 
             #region Shape Type Options dropdown
-            this.oAvailableShapeTypeOptions.Items.Add((int)ShapeTypes.Polygon, PKToolsBusinessLogic.Strings.ShapeGroups_Polygon);
-            this.oAvailableShapeTypeOptions.Items.Add((int)ShapeTypes.PolygonNotRectangle, PKToolsBusinessLogic.Strings.ShapeGroups_PolygonNotRectangle);
-            this.oAvailableShapeTypeOptions.Items.Add((int)ShapeTypes.Radius, PKToolsBusinessLogic.Strings.ShapeGroups_Radius);
+            this.oAvailableShapeTypeOptions.Items.Add((int)ShapeGroups.Polygon, PKToolsBusinessLogic.Strings.ShapeGroups_Polygon);
+            this.oAvailableShapeTypeOptions.Items.Add((int)ShapeGroups.PolygonNotRectangle, PKToolsBusinessLogic.Strings.ShapeGroups_PolygonNotRectangle);
+            this.oAvailableShapeTypeOptions.Items.Add((int)ShapeGroups.Radius, PKToolsBusinessLogic.Strings.ShapeGroups_Radius);
             #endregion
 
             #region Mull Orientations Options dropdown
@@ -282,7 +282,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             this.iGridConditions.Cols[COLKEY_CHECKWHERE].Visible = false;
             // The CheckWhere drop-down is filled right after its column exists, because it relies
             // on that column being present.
-            this.PopulateCheckWhereDropdown(createIfNull: true);
+            this.PopulateCheckWhereDropdown(true);
 
             //WithSubUnitName
             this.iGridConditions.Cols.Add(COLKEY_WITHSUBUNITNAME, Strings.ColumnHeaderWithSubunitName);
