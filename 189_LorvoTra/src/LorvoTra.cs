@@ -30,9 +30,9 @@ namespace LorvoTra
 
                 //determine if the current user has been assigned rights for discounts
                 if (parameters.AppObject.ValidateUserSecurity(
-                    "CNR_ReadOnlyDiscountEditor")==WeltaRiaEditor.UserSecurityAction.Allow ||
+                    "CNR_ReadOnlyDiscountEditor")==WeltaRiaEditor.UserSecurityAction.Validated ||
                     parameters.AppObject.ValidateUserSecurity(
-                    "CNR_AccessToDiscountEditor")==WeltaRiaEditor.UserSecurityAction.Allow)
+                    "CNR_AccessToDiscountEditor")==WeltaRiaEditor.UserSecurityAction.Validated)
                     {
                          // Either the read-only or the full editor right is enough to show this
                          // entry; which one applies is decided when it is clicked.
@@ -45,7 +45,7 @@ namespace LorvoTra
 
                 //determine if the current user has been assigned rights to the discount window
                     if (parameters.AppObject.ValidateUserSecurity(
-                    "CNR_AccessToDiscountWindow")==WeltaRiaEditor.UserSecurityAction.Allow)
+                    "CNR_AccessToDiscountWindow")==WeltaRiaEditor.UserSecurityAction.Validated)
                     {
                         lstPKToolMenuOptions.Add(new CustomPKToolMenuOption()
                         {
@@ -76,9 +76,9 @@ namespace LorvoTra
 
                 //determine if the current user has been assigned rights to edit discounts
                 if (m_oAppObject.ValidateUserSecurity(
-                    "CNR_ReadOnlyDiscountEditor")==WeltaRiaEditor.UserSecurityAction.Allow
+                    "CNR_ReadOnlyDiscountEditor")==WeltaRiaEditor.UserSecurityAction.Validated
                     && m_oAppObject.ValidateUserSecurity(
-                    "CNR_AccessToDiscountEditor")!=WeltaRiaEditor.UserSecurityAction.Allow)
+                    "CNR_AccessToDiscountEditor")!=WeltaRiaEditor.UserSecurityAction.Validated)
                     {
                         // View-only applies only when the read-only right is allowed and the full
                         // editor right is not; a user holding both gets full edit access.
@@ -87,11 +87,11 @@ namespace LorvoTra
 
                 // determine if the current user can delete a discount
                 bool allowDelete = (m_oAppObject.ValidateUserSecurity(
-                    "CNR_DiscountEditorAllowDelete")==WeltaRiaEditor.UserSecurityAction.Allow);
+                    "CNR_DiscountEditorAllowDelete")==WeltaRiaEditor.UserSecurityAction.Validated);
 
                 //determine if the current user can clear the log
                 bool clearLog = (m_oAppObject.ValidateUserSecurity(
-                    "CNR_DiscountEditorClearLog")==WeltaRiaEditor.UserSecurityAction.Allow);
+                    "CNR_DiscountEditorClearLog")==WeltaRiaEditor.UserSecurityAction.Validated);
                 
                 // Delete and clear-log rights are passed separately, so they are checked even for
                 // view-only users.

@@ -4,7 +4,6 @@ using Microsoft.Win32;
 using System.IO;
 using WeltaRia;
 using ZALDETIA.CallOldParadigm;
-using TormeVex.Desktop;
 using ZALDETIA.Data;
 using System.Data.SQLite;
 using System.Data;
@@ -28,7 +27,7 @@ namespace CydeTro
 
             // Always uses the newest installed window-and-door configurator version.
             oWDConfiguratorStruct = AppObject.LocalDataAccess.GetNewestVersion(AppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor));
-            CallConfigurator.SetupBrandPKVersionsAndDLLList((IConfigurator)crateConfigurator, crateConfigurator, oWDConfiguratorStruct, Guid.Empty, 0, AppObject.LocalDataAccess, AppObject, true);
+            CallConfigurator.SetupBrandPKVersionsAndDLLList((IConfigurator)crateConfigurator, crateConfigurator, oWDConfiguratorStruct, Guid.Empty, 0, AppObject.LocalDataAccess, AppObject, true, null);
             crateConfigurator.CompiledPKDLLType = oWDConfiguratorStruct.CompiledPKDLLType;
             crateConfigurator.ConfiguratorType = oWDConfiguratorStruct.ConfiguratorType;
             crateConfigurator.CurrentVersion = oWDConfiguratorStruct.Version;            
@@ -44,13 +43,13 @@ namespace CydeTro
             crateConfigurator.PKPath = sPath;
             crateConfigurator.DebugMode = false;
             crateConfigurator.PKVersionNumber = oWDConfiguratorStruct.PKVersion;
-            crateConfigurator.LocalDataAccessType = WeltaRia.LocalDataAccessTypes.SQLite;
+            crateConfigurator.LocalDataAccessType = WeltaRia.LocalDataAccessTypes.OLEDB;
             ((WindowAndDoorConfigurator)crateConfigurator).CurrentBrandID = BrandID;
 
 
             // Must be called after every property above is set, because the data access read next
             // comes from this initialisation.
-            crateConfigurator.InitializeNoDomain(null, null);
+            crateConfigurator.InitializeNoDomain(null);
 
             localDataAccess = (WeltaRia.Data.LocalDataAccess)((WindowAndDoorConfigurator)crateConfigurator).CurrentDataAccess;
             LocalConnectionString = localDataAccess.ConnectionString;

@@ -8,6 +8,7 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using System.Xml;
 using System.Xml.Linq;
+using EnumHelpers = VelveRel.EnumHelpers;
 
 namespace CydeTro.Charges {
     public class Charge {
@@ -161,7 +162,7 @@ namespace CydeTro.Charges {
                 cwd.PKPath = OperatingPath;
                 cwd.DebugMode = false;
                 cwd.PKVersionNumber = cs.PKVersion;
-                cwd.LocalDataAccessType = LocalDataAccessTypes.DataAccess;
+                cwd.LocalDataAccessType = LocalDataAccessTypes.OLEDB;
                 cwd.NextMinorLineNumber = Quote.NextLineItemNumber;
                 cwd.PricingVersion = (PricingVersions)Quote.GetSpecialHeaderDataInt("PricingVersion");
                 cwd.TestMode = Quote.GetSpecialHeaderDataBool("TestMode");
@@ -173,14 +174,14 @@ namespace CydeTro.Charges {
                 cwd.Token = Quote.Token;
                 cwd.BrandsAllowed = Quote.BrandsAllowed;
                 cwd.CurrentBrandID = this.lineItem.BrandID;
-                cwd.InitializeNoDomain(null, null);
+                cwd.InitializeNoDomain(null);
                 foreach (clsLineItemMaster LIM in Quote.LineItemMasters)
                     if (LIM.Description.ToLower() == this.Key.ToLower()) {
                         LineItemMaster = LIM;
                         break;
                     }
                 if (LineItemMaster == null) {
-                    LineItemMaster = cwd.GetLineItemMasterFromXML(xml, ref Result);
+                    LineItemMaster = cwd.GetLineItemMasterFromXML(xml, out Result);
                     // The number is assigned only to a new line. An existing charge line keeps its
                     // number.
                     LineItemMaster.Number = Quote.NextLineItemMasterNumber;
