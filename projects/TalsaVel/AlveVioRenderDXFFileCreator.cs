@@ -1,12 +1,14 @@
 // Stand-in for 178's DXF file creator (178_TalsaVel/src/AlveVioRenderDXFFileCreator.cs stays out of
 // the build: the DXF writer it and AlveVioRenderDXF build on, RenderDXF.DrawPrimesDXF and the
 // DrawDXF.Autocad namespace, are in no part). It has the members the programming points and 078's
-// quote toolstrip call and writes the drawing's lines, arcs and texts, each on its layer, as a
-// plain DXF entities section; the layer filter and the border are not applied.
+// quote toolstrip call and writes the drawing's lines, arcs and texts, each on its layer, and its
+// dimension lines through 178's AlveVioDrawDimensionLine, as a plain DXF entities section; the layer
+// filter, the border and the info label are not applied.
 using System.Collections;
 using System.Collections.Generic;
 using System.Globalization;
 using System.IO;
+using System.Text;
 using System.Windows.Forms;
 using TormeVex.Quotation;
 using ZALDETIA.Controls.RenderControl;
@@ -65,7 +67,17 @@ namespace TalsaVel
                 DrawLine line = prime as DrawLine;
                 DrawArc arc = prime as DrawArc;
                 DrawText text = prime as DrawText;
-                if (line != null)
+                DrawDimensionLine dimension = prime as DrawDimensionLine;
+                if (dimension != null)
+                {
+                    // As 178's AlveVioRenderDXF writes it: its copy, sized 0.125 inch (the sheet's padding).
+                    AlveVioDrawDimensionLine alveVioDimension = new AlveVioDrawDimensionLine(dimension);
+                    alveVioDimension.Size = 0.125f;
+                    StringBuilder entity = new StringBuilder();
+                    alveVioDimension.DrawThisPrimeDXF(ref entity, layer);
+                    writer.Write(entity.ToString());
+                }
+                else if (line != null)
                 {
                     Pair(writer, 0, "LINE"); Pair(writer, 8, layer);
                     Pair(writer, 10, line.X1); Pair(writer, 20, line.Y1); Pair(writer, 11, line.X2); Pair(writer, 21, line.Y2);
