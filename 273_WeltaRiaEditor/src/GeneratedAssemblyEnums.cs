@@ -396,6 +396,8 @@ namespace WeltaRiaEditor
         MULT_SPEC_VALUE_GENERAL = MullValue,
         MULT_SPEC_CUSTOM_VALUE_GENERAL = MullCustomValue,
         MULT_SPEC_MIRROR = MullMirror,
+        // 239's grille general: the grille type question's fields (its pattern's are GrillePattern)
+        GrilleType = GrilleApp,
     }
     
     /// <summary>
@@ -1524,5 +1526,7 @@ namespace WeltaRiaEditor
         ProductConfigurationTemplate,
         BaseProductTypeTemplate,
         SubUnitTemplate,
+        // 239's frmWindow: a member of another version
+        NormalWindow = Normal,
     }
 }

@@ -395,9 +395,9 @@ namespace WeltaRiaEditor
         private void menuItemGCS_Click(object sender, EventArgs e) { ShowScreen(() => new frmGlobalChangesSeries(AppObject, m_oConfig.UseProductGroupDates)); }
         private void menuItemGenScript_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemGlobalSystemSettings_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void menuItemGrilleApps_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void menuItemGrillePatterns_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void menuItemGrillesGeneral_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemGrilleApps_Click(object sender, EventArgs e) { ShowScreen(() => new GrilleApps(AppObject)); }
+        private void menuItemGrillePatterns_Click(object sender, EventArgs e) { ShowScreen(() => new GrillePatterns(AppObject)); }
+        private void menuItemGrillesGeneral_Click(object sender, EventArgs e) { ShowScreen(() => new frmGrilleGeneral(AppObject)); }
         private void menuItemImport_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemLeadTimeCodes_Click(object sender, EventArgs e) { ShowScreen(() => new LeadTimeCodes(AppObject)); }
         private void menuItemLibrary_Click(object sender, EventArgs e) { ShowScreen(() => new frmLibrary(AppObject)); }
@@ -501,7 +501,13 @@ namespace WeltaRiaEditor
         private void mnuItmMoveAttrToWSIDToWID_Click(object sender, EventArgs e) { OpenPopulateWSIDToWID(); }
         private void mnuItmProductGroups_Click(object sender, EventArgs e) { ShowScreen(() => new FormMaintainProductGroups(AppObject)); }
         private void mnuLooksSetup_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuNFRCMenu_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuNFRCMenu_Click(object sender, EventArgs e)
+        {
+            if (sender == mnuNFRCConfiguration)
+                ShowScreen(() => new FormNFRCConfiguration(Icon, AppObject, AppObject.DataAccess.UseDynamicNFRCRatings(out _)));
+            else
+                ScreenNotAvailable(sender);
+        }
         private void mnuPKBrandToPartsMapping_Click(object sender, EventArgs e) { ShowScreen(() => new PartBrandMappingForm(AppObject)); }
         private void mnuPreferences_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuPreferencesXml_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }

@@ -136,14 +136,14 @@ namespace WeltaRiaEditor.Program.Tests
         private static readonly FieldInfo EditorField = typeof(FormMain).GetField("m_oEditorAppObject", BindingFlags.NonPublic | BindingFlags.Instance);
 
         [Fact]
-        public void HandlersOfSixMenusOpenTheirScreensOverTheEditorsAppObject()
+        public void HandlersOfSixMenusAndTheGrilleAndNFRCItemsOpenTheirScreensOverTheEditorsAppObject()
         {
             FormMain form = OpenInMemory(EditorMemory.Editor());
             ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
             var opened = new List<string>();
-            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesEntryDoorOffsets" })
+            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration" })
                 MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f => { opened.Add(f.GetType().Name); return DialogResult.Cancel; });
-            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "DrawingOffsetsForm" }, opened);
+            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration" }, opened);
             // The in-memory app object has no preferences to save when FormMain closes.
             EditorField.SetValue(form, null);
             form.Close();

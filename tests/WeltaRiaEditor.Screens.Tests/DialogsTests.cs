@@ -28,6 +28,27 @@ namespace WeltaRiaEditor.Screens.Tests
             (Control)form.GetType().GetField(name, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(form);
 
         [Fact]
+        public void GrilleAppsSaveANewAppAsGAIMinusOneAndDeleteTheSelectedOneByItsGAI()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetAllGrilleAppsRecords"] = new List<GrilleAppRecord> { new GrilleAppRecord(4, "Colonial") };
+            using (var screen = new GrilleApps(EditorMemory.Editor(dataAccess)))
+            {
+                screen.Show();
+                var list = (ListBox)FieldOf(screen, "lstGrilleApps");
+                Button button(string text) => screen.Controls.OfType<Button>().Single(b => b.Text == text);
+                button("Add").PerformClick();
+                ((GrilleAppRecord)list.SelectedItem).DisplayName = "Prairie";
+                button("Save").PerformClick();
+                list.SelectedIndex = 0;
+                button("Delete").PerformClick();
+            }
+            var saved = (GrilleAppRecord)dataAccess.Calls.Single(c => c.MethodName == "AddEditGrilleApp").Args[0];
+            Assert.Equal(new object[] { -1, "Prairie" }, new object[] { saved.GAI, saved.DisplayName });
+            Assert.Equal(4, dataAccess.Calls.Single(c => c.MethodName == "DeleteGrilleApp").Args[0]);
+        }
+
+        [Fact]
         public void MullListAddsAMullValueThroughTheDataAccess()
         {
             var dataAccess = new EditorMemory.MemoryDataAccess();
