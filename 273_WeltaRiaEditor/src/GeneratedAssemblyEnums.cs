@@ -432,6 +432,8 @@ namespace WeltaRiaEditor
         WindowsetXML,
         WindowSetNoXML,
         FullyConfigured,
+        // 239's QuickCode: the single window set (standard) code of another version
+        SingleWindowset = Normal,
     }
     
     /// <summary>

@@ -413,7 +413,7 @@ namespace WeltaRiaEditor
         private void menuItemPricingDimensions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemPricingNonDimensions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemQuestionGroup_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void menuItemQuickCodes_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemQuickCodes_Click(object sender, EventArgs e) { ShowScreen(() => new QuickCode(AppObject, Icon)); }
         private void menuItemRebuildPartTree_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemSourceCodeMangement_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemTokenNodes_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }

@@ -99,6 +99,8 @@ namespace WeltaRiaEditor.Program.Tests
             Assert.Equal(new[] { NoCatalog }, Click(form, "mnuCommon"));
             // The stacking breakout reads its window sets from the catalog as it loads.
             Assert.Equal(new[] { NoCatalog }, Click(form, "mnuStackingBreakout"));
+            // So do the quick codes, as they open.
+            Assert.Equal(new[] { NoCatalog }, Click(form, "menuItemQuickCodes"));
             Assert.False(form.IsDisposed);
             form.Close();
         }

@@ -28,6 +28,37 @@ namespace WeltaRiaEditor.Screens.Tests
             (Control)form.GetType().GetField(name, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(form);
 
         [Fact]
+        public void AddQuickCodeNeedsACodeAndAWindowSetAndIsFullyConfiguredOnlyOverAUnit()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetAllWindowSets"] = new WindowSetList { new WindowSet { WindowSetID = 7, stext = "Casement" } };
+            var refused = new List<string>();
+            var boxes = WhenOpen<Form>(box =>
+            {
+                if (box.GetType().Namespace != "System.Windows.Forms") return;
+                refused.Add(box.Text);
+                box.Close();
+            });
+            using (var dialog = new AddQuickCode(EditorMemory.Editor(dataAccess), false, null))
+            {
+                dialog.Show();
+                var ok = dialog.Controls.OfType<Button>().Single(b => b.Text == "OK");
+                dialog.QuickCodeType = QuickCodeTypes.FullyConfigured;
+                Assert.Equal(QuickCodeTypes.SingleWindowset, dialog.QuickCodeType);
+                dialog.Code = "C1";
+                ok.PerformClick();
+                dialog.WSID = 7;
+                ok.PerformClick();
+                Assert.Equal(new object[] { DialogResult.OK, 7, "C1" }, new object[] { dialog.DialogResult, dialog.WSID, dialog.Code });
+                dialog.UnitXML = "<Unit />";
+                dialog.QuickCodeType = QuickCodeTypes.FullyConfigured;
+                Assert.Equal(QuickCodeTypes.FullyConfigured, dialog.QuickCodeType);
+            }
+            boxes.Stop();
+            Assert.Single(refused);
+        }
+
+        [Fact]
         public void GrilleAppsSaveANewAppAsGAIMinusOneAndDeleteTheSelectedOneByItsGAI()
         {
             var dataAccess = new EditorMemory.MemoryDataAccess();

@@ -56,5 +56,9 @@ namespace WeltaRiaEditor
         internal static string TheNameIsTooLong { get { return Get("TheNameIsTooLong"); } }
         internal static string ThisFieldIsRequired { get { return Get("ThisFieldIsRequired"); } }
         internal static string ValueMustBeNumerical { get { return Get("ValueMustBeNumerical"); } }
+        internal static string ConfiguredQuickCode { get { return Get("ConfiguredQuickCode"); } }
+        internal static string MakeASelectionOrCancel { get { return Get("MakeASelectionOrCancel"); } }
+        internal static string SelectionRequired { get { return Get("SelectionRequired"); } }
+        internal static string SingleWindowset { get { return Get("SingleWindowset"); } }
     }
 }
