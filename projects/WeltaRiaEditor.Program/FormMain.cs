@@ -9,6 +9,7 @@ using TormeVex.Credentials;
 using WeltaRiaEditor.ClientDiscounts;
 using WeltaRiaEditor.Parts;
 using WeltaRiaEditor.ProductGroups;
+using WeltaRiaEditor.RuleBuilder.UI.Forms;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CreateLocalDatabase;
 using ZALDETIA.ZalnoTix.DrawingDiscovery.UI;
@@ -483,7 +484,15 @@ namespace WeltaRiaEditor
         private void mmuSimpleDrawingRules_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuAttributes_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuBrands_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuChangeControlComments_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuChangeControlComments_Click(object sender, EventArgs e)
+        {
+            ShowScreen(() =>
+            {
+                FormChangeControlComments screen = new FormChangeControlComments();
+                screen.Initialize(AppObject.ChangeControl);
+                return screen;
+            });
+        }
         private void mnuClientDiscounts_Click(object sender, EventArgs e) { ShowScreen(() => new Discounts(AppObject)); }
         private void mnuCommon_Click(object sender, EventArgs e) { ShowScreen(() => new frmCommon(AppObject, AppObject.UserID, AppObject.SourceCodeHelper)); }
         private void mnuConformanceTemplates_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
@@ -566,7 +575,15 @@ namespace WeltaRiaEditor
         private void mnuToolsGenerateDiscountCodesForSeries_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuToolsImportTrackPoint_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTranslator_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuViewChangesHistory_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuViewChangesHistory_Click(object sender, EventArgs e)
+        {
+            ShowScreen(() =>
+            {
+                FormChangeControlViewHistory screen = new FormChangeControlViewHistory();
+                screen.Initialize(Icon, AppObject.ChangeControl);
+                return screen;
+            });
+        }
         private void mnuViewConformanceRuleResults_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void parametricDrawingsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void partClientGroupingsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }

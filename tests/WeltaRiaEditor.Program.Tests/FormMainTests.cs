@@ -138,14 +138,28 @@ namespace WeltaRiaEditor.Program.Tests
         private static readonly FieldInfo EditorField = typeof(FormMain).GetField("m_oEditorAppObject", BindingFlags.NonPublic | BindingFlags.Instance);
 
         [Fact]
-        public void HandlersOfSixMenusAndTheGrilleAndNFRCItemsOpenTheirScreensOverTheEditorsAppObject()
+        public void HandlersOfSixMenusAndTheGrilleNFRCAndChangeControlItemsOpenTheirScreensOverTheEditorsAppObject()
         {
-            FormMain form = OpenInMemory(EditorMemory.Editor());
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            EditorAppObject editor = EditorMemory.Editor(dataAccess);
+            typeof(EditorAppObject).GetProperty("ChangeControl").SetValue(editor, new WeltaRiaEditor.TemplatesLogicCore.PKChangeControl(1, Guid.NewGuid(), "demo", editor.DataAccess));
+            FormMain form = OpenInMemory(editor);
             ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
             var opened = new List<string>();
-            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration" })
-                MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f => { opened.Add(f.GetType().Name); return DialogResult.Cancel; });
-            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration" }, opened);
+            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "mnuChangeControlComments", "mnuViewChangesHistory" })
+                MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f =>
+                {
+                    opened.Add(f.GetType().Name);
+                    // The comments form closes only once its project and comment are saved.
+                    if (!(f is WeltaRiaEditor.RuleBuilder.UI.Forms.FormChangeControlComments))
+                        return DialogResult.Cancel;
+                    f.Controls.Find("txtProjectID", true)[0].Text = "P7";
+                    f.Controls.Find("txtComments", true)[0].Text = "Grille apps";
+                    ((Button)f.Controls.Find("btnSave", true)[0]).PerformClick();
+                    return DialogResult.OK;
+                });
+            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "FormChangeControlComments", "FormChangeControlViewHistory" }, opened);
+            Assert.Equal(new object[] { "P7", "Grille apps" }, dataAccess.Calls.Last(c => c.MethodName == "SaveChangeControlComment").Args.Skip(3).ToArray());
             // The in-memory app object has no preferences to save when FormMain closes.
             EditorField.SetValue(form, null);
             form.Close();
