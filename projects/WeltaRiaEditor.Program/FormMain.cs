@@ -366,12 +366,18 @@ namespace WeltaRiaEditor
 
         private void DeleteSelectedWindowSet()
         {
-            WindowSet windowSet = lstWindowSets.SelectedItem as WindowSet;
-            if (windowSet == null || MessageBox.Show(this, string.Format(Strings.ConfirmDeleteWindowSet, windowSet), Strings.ApplicationName, MessageBoxButtons.YesNo) != DialogResult.Yes)
+            if (lstWindowSets.SelectedItem is WindowSet windowSet)
+                DeleteAfterQuestion(string.Format(Strings.ConfirmDeleteWindowSet, windowSet), () => AppObject.DataAccess.DeleteWindowSet(windowSet.WindowSetID));
+        }
+
+        /// <summary>Deletes after the user says yes, then lists the window sets and windows again; a failure is shown.</summary>
+        private void DeleteAfterQuestion(string question, Action delete)
+        {
+            if (MessageBox.Show(this, question, Strings.ApplicationName, MessageBoxButtons.YesNo) != DialogResult.Yes)
                 return;
             try
             {
-                AppObject.DataAccess.DeleteWindowSet(windowSet.WindowSetID);
+                delete();
                 LoadWindowSets();
             }
             catch (Exception ex)
@@ -604,7 +610,11 @@ namespace WeltaRiaEditor
         private void tsbtnAddWindowSet_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsbtnCopyWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsbtnCopyWindowSets_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void tsbtnDeleteWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsbtnDeleteWindow_Click(object sender, EventArgs e)
+        {
+            if (lstWindows.SelectedItem is Window window)
+                DeleteAfterQuestion(string.Format(Strings.ConfirmDeleteWindow, window), () => AppObject.DataAccess.DeleteWindow(window.WindowID));
+        }
         private void tsbtnDeleteWindowset_Click(object sender, EventArgs e) { DeleteSelectedWindowSet(); }
         private void tsbtnEditWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsbtnEditWindowset_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }

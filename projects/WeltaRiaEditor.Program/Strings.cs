@@ -17,5 +17,6 @@ namespace WeltaRiaEditor
         internal const string ToolNotFound = "{0} was not found in the client folder.";
         internal const string SelectWindowSet = "Select a window set first.";
         internal const string ConfirmDeleteWindowSet = "Delete the window set \"{0}\"?";
+        internal const string ConfirmDeleteWindow = "Delete the window \"{0}\"?";
     }
 }

@@ -166,6 +166,21 @@ namespace WeltaRiaEditor.Program.Tests
         }
 
         [Fact]
+        public void DeleteWindowAsksThenDeletesTheSelectedWindowThroughTheDataAccess()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            FormMain form = OpenInMemory(EditorMemory.Editor(dataAccess));
+            ((ListBox)form.Controls.Find("lstWindows", true)[0]).DataSource = new List<Window> { new Window { WindowID = 5, stext = "Picture" } };
+            ToolStripItem delete = ((ToolStrip)form.Controls.Find("tsWindows", true)[0]).Items["tsbtnDeleteWindow"];
+            MessageBoxCloser.Answer(() => delete.PerformClick(), f => DialogResult.No);
+            Assert.DoesNotContain(dataAccess.Calls, c => c.MethodName == "DeleteWindow");
+            MessageBoxCloser.Answer(() => delete.PerformClick(), f => DialogResult.Yes);
+            Assert.Equal(5, dataAccess.Calls.Single(c => c.MethodName == "DeleteWindow").Args[0]);
+            EditorField.SetValue(form, null);
+            form.Close();
+        }
+
+        [Fact]
         public void RunCreateLocalShowsTheSourceServersRefusalInItsProgressBoxAndKeepsNoLocalDatabase()
         {
             var dataAccess = new EditorMemory.MemoryDataAccess();
