@@ -132,6 +132,43 @@ namespace WeltaRiaEditor.Screens.Tests
         }
 
         [Fact]
+        public void MullOptionValuesLinkTheAddedValueOfItsOrientationAndUnlinkTheSavedOnesNoLongerShown()
+        {
+            MullValues narrow = new MullValues { ID = Guid.NewGuid(), DisplayName = "Narrow" }, wide = new MullValues { ID = Guid.NewGuid(), DisplayName = "Wide" };
+            Guid otherOrientation = Guid.NewGuid();
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetMullValuesByOrientation"] = new List<MullValues> { narrow, wide };
+            dataAccess.Answers["GetMullValuesByMullOption"] = new List<MullValues> { new MullValues { ID = narrow.ID }, new MullValues { ID = otherOrientation } };
+            var shown = new List<string>();
+            var boxes = WhenOpen<Form>(box =>
+            {
+                if (box.GetType().Namespace == "System.Windows.Forms")
+                    box.Close();
+            });
+            var timer = WhenOpen<frmMullOptionsToValues>(dialog =>
+            {
+                var linked = (ListView)FieldOf(dialog, "lstMullValues");
+                var available = (ListView)FieldOf(dialog, "lstMullValueList");
+                shown.AddRange(linked.Items.Cast<ListViewItem>().Select(i => i.Text));
+                available.Items[0].Selected = true;
+                ((Button)FieldOf(dialog, "butAdd")).PerformClick();
+                ((Button)FieldOf(dialog, "butSave")).PerformClick();
+                dialog.Close();
+            });
+            using (var option = new frmMulls(7, EditorMemory.Editor(dataAccess), new ExtensibleMull { MullID = 3, MullOrientation = MullOrientations.Horizontal }))
+            {
+                option.Show();
+                option.Controls.OfType<Button>().Single(b => b.Text == "Values").PerformClick();
+            }
+            timer.Stop();
+            boxes.Stop();
+            Assert.Equal(new[] { "Narrow" }, shown);
+            Assert.Equal(MullOrientations.Horizontal, dataAccess.Calls.Single(c => c.MethodName == "GetMullValuesByOrientation").Args[0]);
+            Assert.Equal(new object[] { 3, wide.ID }, new object[] { dataAccess.Calls.Single(c => c.MethodName == "SaveMullValuesForMullOption").Args[0], ((List<Guid>)dataAccess.Calls.Single(c => c.MethodName == "SaveMullValuesForMullOption").Args[1]).Single() });
+            Assert.Equal(otherOrientation, ((List<Guid>)dataAccess.Calls.Single(c => c.MethodName == "DeleteMullValuesForMullOption").Args[1]).Single());
+        }
+
+        [Fact]
         public void WindowSetMullsAddsAMullOptionThroughTheDataAccess()
         {
             var dataAccess = new EditorMemory.MemoryDataAccess();

@@ -7,7 +7,8 @@ namespace WeltaRiaEditor
     /// <summary>
     /// The mull option dialog that 239's window set mulls opens: a new mull option (ID 0), or the given
     /// one, edited field by field and saved through the editor's data access (AddEditMullOption, which
-    /// adds an option without an ID and returns its new ID).
+    /// adds an option without an ID and returns its new ID); Values opens a saved option's mull values
+    /// (239's frmMullOptionsToValues, for its orientation).
     /// </summary>
     public class frmMulls : Form
     {
@@ -21,6 +22,7 @@ namespace WeltaRiaEditor
         private readonly TextBox txtHelpDescription = new TextBox();
         private readonly Button butSave = new Button { Text = "Save" };
         private readonly Button butCancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel };
+        private readonly Button butValues = new Button { Text = "Values" };
 
         public frmMulls(int WindowSetID, EditorAppObject AO) : this(WindowSetID, AO, new ExtensibleMull { Visible = true }) { }
 
@@ -46,6 +48,10 @@ namespace WeltaRiaEditor
             }
             butSave.SetBounds(170, y + 5, 75, 23);
             butCancel.SetBounds(255, y + 5, 75, 23);
+            butValues.SetBounds(10, y + 5, 75, 23);
+            butValues.Enabled = Mull.MullID != 0;
+            butValues.Click += butValues_Click;
+            Controls.Add(butValues);
             butSave.Click += butSave_Click;
             Controls.Add(butSave);
             Controls.Add(butCancel);
@@ -62,6 +68,12 @@ namespace WeltaRiaEditor
 
         /// <summary>The mull option edited here; a new one has its ID once it is saved.</summary>
         public ExtensibleMull Mull { get; }
+
+        private void butValues_Click(object sender, EventArgs e)
+        {
+            using (var dlg = new frmMullOptionsToValues(iWindowSetID, Mull.MullID, m_AO, Mull.MullOrientation))
+                dlg.ShowDialog(this);
+        }
 
         private void butSave_Click(object sender, EventArgs e)
         {
