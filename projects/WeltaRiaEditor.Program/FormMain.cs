@@ -9,6 +9,7 @@ using TormeVex.Credentials;
 using WeltaRiaEditor.ClientDiscounts;
 using WeltaRiaEditor.Parts;
 using WeltaRiaEditor.ProductGroups;
+using WeltaRiaEditor.RuleBuilder.UI.Forms;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CreateLocalDatabase;
 using ZALDETIA.ZalnoTix.DrawingDiscovery.UI;
@@ -365,12 +366,18 @@ namespace WeltaRiaEditor
 
         private void DeleteSelectedWindowSet()
         {
-            WindowSet windowSet = lstWindowSets.SelectedItem as WindowSet;
-            if (windowSet == null || MessageBox.Show(this, string.Format(Strings.ConfirmDeleteWindowSet, windowSet), Strings.ApplicationName, MessageBoxButtons.YesNo) != DialogResult.Yes)
+            if (lstWindowSets.SelectedItem is WindowSet windowSet)
+                DeleteAfterQuestion(string.Format(Strings.ConfirmDeleteWindowSet, windowSet), () => AppObject.DataAccess.DeleteWindowSet(windowSet.WindowSetID));
+        }
+
+        /// <summary>Deletes after the user says yes, then lists the window sets and windows again; a failure is shown.</summary>
+        private void DeleteAfterQuestion(string question, Action delete)
+        {
+            if (MessageBox.Show(this, question, Strings.ApplicationName, MessageBoxButtons.YesNo) != DialogResult.Yes)
                 return;
             try
             {
-                AppObject.DataAccess.DeleteWindowSet(windowSet.WindowSetID);
+                delete();
                 LoadWindowSets();
             }
             catch (Exception ex)
@@ -395,9 +402,9 @@ namespace WeltaRiaEditor
         private void menuItemGCS_Click(object sender, EventArgs e) { ShowScreen(() => new frmGlobalChangesSeries(AppObject, m_oConfig.UseProductGroupDates)); }
         private void menuItemGenScript_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemGlobalSystemSettings_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void menuItemGrilleApps_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void menuItemGrillePatterns_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void menuItemGrillesGeneral_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemGrilleApps_Click(object sender, EventArgs e) { ShowScreen(() => new GrilleApps(AppObject)); }
+        private void menuItemGrillePatterns_Click(object sender, EventArgs e) { ShowScreen(() => new GrillePatterns(AppObject)); }
+        private void menuItemGrillesGeneral_Click(object sender, EventArgs e) { ShowScreen(() => new frmGrilleGeneral(AppObject)); }
         private void menuItemImport_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemLeadTimeCodes_Click(object sender, EventArgs e) { ShowScreen(() => new LeadTimeCodes(AppObject)); }
         private void menuItemLibrary_Click(object sender, EventArgs e) { ShowScreen(() => new frmLibrary(AppObject)); }
@@ -413,7 +420,7 @@ namespace WeltaRiaEditor
         private void menuItemPricingDimensions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemPricingNonDimensions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemQuestionGroup_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void menuItemQuickCodes_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemQuickCodes_Click(object sender, EventArgs e) { ShowScreen(() => new QuickCode(AppObject, Icon)); }
         private void menuItemRebuildPartTree_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemSourceCodeMangement_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemTokenNodes_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
@@ -483,7 +490,15 @@ namespace WeltaRiaEditor
         private void mmuSimpleDrawingRules_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuAttributes_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuBrands_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuChangeControlComments_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuChangeControlComments_Click(object sender, EventArgs e)
+        {
+            ShowScreen(() =>
+            {
+                FormChangeControlComments screen = new FormChangeControlComments();
+                screen.Initialize(AppObject.ChangeControl);
+                return screen;
+            });
+        }
         private void mnuClientDiscounts_Click(object sender, EventArgs e) { ShowScreen(() => new Discounts(AppObject)); }
         private void mnuCommon_Click(object sender, EventArgs e) { ShowScreen(() => new frmCommon(AppObject, AppObject.UserID, AppObject.SourceCodeHelper)); }
         private void mnuConformanceTemplates_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
@@ -501,7 +516,13 @@ namespace WeltaRiaEditor
         private void mnuItmMoveAttrToWSIDToWID_Click(object sender, EventArgs e) { OpenPopulateWSIDToWID(); }
         private void mnuItmProductGroups_Click(object sender, EventArgs e) { ShowScreen(() => new FormMaintainProductGroups(AppObject)); }
         private void mnuLooksSetup_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuNFRCMenu_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuNFRCMenu_Click(object sender, EventArgs e)
+        {
+            if (sender == mnuNFRCConfiguration)
+                ShowScreen(() => new FormNFRCConfiguration(Icon, AppObject, AppObject.DataAccess.UseDynamicNFRCRatings(out _)));
+            else
+                ScreenNotAvailable(sender);
+        }
         private void mnuPKBrandToPartsMapping_Click(object sender, EventArgs e) { ShowScreen(() => new PartBrandMappingForm(AppObject)); }
         private void mnuPreferences_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuPreferencesXml_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
@@ -560,7 +581,15 @@ namespace WeltaRiaEditor
         private void mnuToolsGenerateDiscountCodesForSeries_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuToolsImportTrackPoint_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTranslator_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuViewChangesHistory_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuViewChangesHistory_Click(object sender, EventArgs e)
+        {
+            ShowScreen(() =>
+            {
+                FormChangeControlViewHistory screen = new FormChangeControlViewHistory();
+                screen.Initialize(Icon, AppObject.ChangeControl);
+                return screen;
+            });
+        }
         private void mnuViewConformanceRuleResults_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void parametricDrawingsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void partClientGroupingsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
@@ -581,7 +610,11 @@ namespace WeltaRiaEditor
         private void tsbtnAddWindowSet_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsbtnCopyWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsbtnCopyWindowSets_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void tsbtnDeleteWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsbtnDeleteWindow_Click(object sender, EventArgs e)
+        {
+            if (lstWindows.SelectedItem is Window window)
+                DeleteAfterQuestion(string.Format(Strings.ConfirmDeleteWindow, window), () => AppObject.DataAccess.DeleteWindow(window.WindowID));
+        }
         private void tsbtnDeleteWindowset_Click(object sender, EventArgs e) { DeleteSelectedWindowSet(); }
         private void tsbtnEditWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsbtnEditWindowset_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }

@@ -99,6 +99,8 @@ namespace WeltaRiaEditor.Program.Tests
             Assert.Equal(new[] { NoCatalog }, Click(form, "mnuCommon"));
             // The stacking breakout reads its window sets from the catalog as it loads.
             Assert.Equal(new[] { NoCatalog }, Click(form, "mnuStackingBreakout"));
+            // So do the quick codes, as they open.
+            Assert.Equal(new[] { NoCatalog }, Click(form, "menuItemQuickCodes"));
             Assert.False(form.IsDisposed);
             form.Close();
         }
@@ -136,15 +138,44 @@ namespace WeltaRiaEditor.Program.Tests
         private static readonly FieldInfo EditorField = typeof(FormMain).GetField("m_oEditorAppObject", BindingFlags.NonPublic | BindingFlags.Instance);
 
         [Fact]
-        public void HandlersOfSixMenusOpenTheirScreensOverTheEditorsAppObject()
+        public void HandlersOfSixMenusAndTheGrilleNFRCAndChangeControlItemsOpenTheirScreensOverTheEditorsAppObject()
         {
-            FormMain form = OpenInMemory(EditorMemory.Editor());
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            EditorAppObject editor = EditorMemory.Editor(dataAccess);
+            typeof(EditorAppObject).GetProperty("ChangeControl").SetValue(editor, new WeltaRiaEditor.TemplatesLogicCore.PKChangeControl(1, Guid.NewGuid(), "demo", editor.DataAccess));
+            FormMain form = OpenInMemory(editor);
             ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
             var opened = new List<string>();
-            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesEntryDoorOffsets" })
-                MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f => { opened.Add(f.GetType().Name); return DialogResult.Cancel; });
-            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "DrawingOffsetsForm" }, opened);
+            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "mnuChangeControlComments", "mnuViewChangesHistory" })
+                MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f =>
+                {
+                    opened.Add(f.GetType().Name);
+                    // The comments form closes only once its project and comment are saved.
+                    if (!(f is WeltaRiaEditor.RuleBuilder.UI.Forms.FormChangeControlComments))
+                        return DialogResult.Cancel;
+                    f.Controls.Find("txtProjectID", true)[0].Text = "P7";
+                    f.Controls.Find("txtComments", true)[0].Text = "Grille apps";
+                    ((Button)f.Controls.Find("btnSave", true)[0]).PerformClick();
+                    return DialogResult.OK;
+                });
+            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "FormChangeControlComments", "FormChangeControlViewHistory" }, opened);
+            Assert.Equal(new object[] { "P7", "Grille apps" }, dataAccess.Calls.Last(c => c.MethodName == "SaveChangeControlComment").Args.Skip(3).ToArray());
             // The in-memory app object has no preferences to save when FormMain closes.
+            EditorField.SetValue(form, null);
+            form.Close();
+        }
+
+        [Fact]
+        public void DeleteWindowAsksThenDeletesTheSelectedWindowThroughTheDataAccess()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            FormMain form = OpenInMemory(EditorMemory.Editor(dataAccess));
+            ((ListBox)form.Controls.Find("lstWindows", true)[0]).DataSource = new List<Window> { new Window { WindowID = 5, stext = "Picture" } };
+            ToolStripItem delete = ((ToolStrip)form.Controls.Find("tsWindows", true)[0]).Items["tsbtnDeleteWindow"];
+            MessageBoxCloser.Answer(() => delete.PerformClick(), f => DialogResult.No);
+            Assert.DoesNotContain(dataAccess.Calls, c => c.MethodName == "DeleteWindow");
+            MessageBoxCloser.Answer(() => delete.PerformClick(), f => DialogResult.Yes);
+            Assert.Equal(5, dataAccess.Calls.Single(c => c.MethodName == "DeleteWindow").Args[0]);
             EditorField.SetValue(form, null);
             form.Close();
         }

@@ -28,6 +28,58 @@ namespace WeltaRiaEditor.Screens.Tests
             (Control)form.GetType().GetField(name, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(form);
 
         [Fact]
+        public void AddQuickCodeNeedsACodeAndAWindowSetAndIsFullyConfiguredOnlyOverAUnit()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetAllWindowSets"] = new WindowSetList { new WindowSet { WindowSetID = 7, stext = "Casement" } };
+            var refused = new List<string>();
+            var boxes = WhenOpen<Form>(box =>
+            {
+                if (box.GetType().Namespace != "System.Windows.Forms") return;
+                refused.Add(box.Text);
+                box.Close();
+            });
+            using (var dialog = new AddQuickCode(EditorMemory.Editor(dataAccess), false, null))
+            {
+                dialog.Show();
+                var ok = dialog.Controls.OfType<Button>().Single(b => b.Text == "OK");
+                dialog.QuickCodeType = QuickCodeTypes.FullyConfigured;
+                Assert.Equal(QuickCodeTypes.SingleWindowset, dialog.QuickCodeType);
+                dialog.Code = "C1";
+                ok.PerformClick();
+                dialog.WSID = 7;
+                ok.PerformClick();
+                Assert.Equal(new object[] { DialogResult.OK, 7, "C1" }, new object[] { dialog.DialogResult, dialog.WSID, dialog.Code });
+                dialog.UnitXML = "<Unit />";
+                dialog.QuickCodeType = QuickCodeTypes.FullyConfigured;
+                Assert.Equal(QuickCodeTypes.FullyConfigured, dialog.QuickCodeType);
+            }
+            boxes.Stop();
+            Assert.Single(refused);
+        }
+
+        [Fact]
+        public void GrilleAppsSaveANewAppAsGAIMinusOneAndDeleteTheSelectedOneByItsGAI()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetAllGrilleAppsRecords"] = new List<GrilleAppRecord> { new GrilleAppRecord(4, "Colonial") };
+            using (var screen = new GrilleApps(EditorMemory.Editor(dataAccess)))
+            {
+                screen.Show();
+                var list = (ListBox)FieldOf(screen, "lstGrilleApps");
+                Button button(string text) => screen.Controls.OfType<Button>().Single(b => b.Text == text);
+                button("Add").PerformClick();
+                ((GrilleAppRecord)list.SelectedItem).DisplayName = "Prairie";
+                button("Save").PerformClick();
+                list.SelectedIndex = 0;
+                button("Delete").PerformClick();
+            }
+            var saved = (GrilleAppRecord)dataAccess.Calls.Single(c => c.MethodName == "AddEditGrilleApp").Args[0];
+            Assert.Equal(new object[] { -1, "Prairie" }, new object[] { saved.GAI, saved.DisplayName });
+            Assert.Equal(4, dataAccess.Calls.Single(c => c.MethodName == "DeleteGrilleApp").Args[0]);
+        }
+
+        [Fact]
         public void MullListAddsAMullValueThroughTheDataAccess()
         {
             var dataAccess = new EditorMemory.MemoryDataAccess();
@@ -77,6 +129,43 @@ namespace WeltaRiaEditor.Screens.Tests
             boxes.Stop();
             var saved = (MullValues)dataAccess.Calls.Single(c => c.MethodName == "SaveMullValue").Args[0];
             Assert.Equal(new object[] { id, "Wide", "W", 3.25f, MullTypes.FieldMull }, new object[] { saved.ID, saved.DisplayName, saved.BackendName, saved.MullValue, saved.MullType });
+        }
+
+        [Fact]
+        public void MullOptionValuesLinkTheAddedValueOfItsOrientationAndUnlinkTheSavedOnesNoLongerShown()
+        {
+            MullValues narrow = new MullValues { ID = Guid.NewGuid(), DisplayName = "Narrow" }, wide = new MullValues { ID = Guid.NewGuid(), DisplayName = "Wide" };
+            Guid otherOrientation = Guid.NewGuid();
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetMullValuesByOrientation"] = new List<MullValues> { narrow, wide };
+            dataAccess.Answers["GetMullValuesByMullOption"] = new List<MullValues> { new MullValues { ID = narrow.ID }, new MullValues { ID = otherOrientation } };
+            var shown = new List<string>();
+            var boxes = WhenOpen<Form>(box =>
+            {
+                if (box.GetType().Namespace == "System.Windows.Forms")
+                    box.Close();
+            });
+            var timer = WhenOpen<frmMullOptionsToValues>(dialog =>
+            {
+                var linked = (ListView)FieldOf(dialog, "lstMullValues");
+                var available = (ListView)FieldOf(dialog, "lstMullValueList");
+                shown.AddRange(linked.Items.Cast<ListViewItem>().Select(i => i.Text));
+                available.Items[0].Selected = true;
+                ((Button)FieldOf(dialog, "butAdd")).PerformClick();
+                ((Button)FieldOf(dialog, "butSave")).PerformClick();
+                dialog.Close();
+            });
+            using (var option = new frmMulls(7, EditorMemory.Editor(dataAccess), new ExtensibleMull { MullID = 3, MullOrientation = MullOrientations.Horizontal }))
+            {
+                option.Show();
+                option.Controls.OfType<Button>().Single(b => b.Text == "Values").PerformClick();
+            }
+            timer.Stop();
+            boxes.Stop();
+            Assert.Equal(new[] { "Narrow" }, shown);
+            Assert.Equal(MullOrientations.Horizontal, dataAccess.Calls.Single(c => c.MethodName == "GetMullValuesByOrientation").Args[0]);
+            Assert.Equal(new object[] { 3, wide.ID }, new object[] { dataAccess.Calls.Single(c => c.MethodName == "SaveMullValuesForMullOption").Args[0], ((List<Guid>)dataAccess.Calls.Single(c => c.MethodName == "SaveMullValuesForMullOption").Args[1]).Single() });
+            Assert.Equal(otherOrientation, ((List<Guid>)dataAccess.Calls.Single(c => c.MethodName == "DeleteMullValuesForMullOption").Args[1]).Single());
         }
 
         [Fact]
