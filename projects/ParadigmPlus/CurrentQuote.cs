@@ -6,5 +6,7 @@ namespace WeltaRia.ClientApplication
     public class CurrentQuote
     {
         public clsQuotation oCurrentOpenQuote;
+        /// <summary>The quote's parent, when it is an alternate; 071's alternate keeps its child quotes up to date (the open path sets none: no part shows the parent loaded with it).</summary>
+        public clsQuotation ParentQuote;
     }
 }

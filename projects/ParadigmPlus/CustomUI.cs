@@ -27,3 +27,29 @@ namespace WeltaRia.ClientApplication.CustomUI
     {
     }
 }
+
+namespace WeltaRia.ClientApplication.CustomUI
+{
+    /// <summary>A custom region asks the client to copy a quote with the options; Result is the copy's ID (Guid.Empty when none was made).</summary>
+    public class CopyQuoteFromCustomRegionEventArgs : EventArgs
+    {
+        public Guid OriginalQuoteID { get; set; }
+        public ZALDETIA.QuoteManagement.QuoteCopyOptions Options { get; set; }
+        public Guid Result { get; set; }
+    }
+
+    /// <summary>A custom region asks the client to send the quote its options (BaseQuoteProgrammingPointParams) hold.</summary>
+    public class SendQuoteFromCustomRegionEventArgs : EventArgs
+    {
+        public object Options { get; set; }
+        public bool WasSendSuccessful { get; set; }
+    }
+
+    public class CopyQuoteFromCustomRegionEvent : CustomUIEvent<CopyQuoteFromCustomRegionEventArgs>
+    {
+    }
+
+    public class SendQuoteFromCustomRegionEvent : CustomUIEvent<SendQuoteFromCustomRegionEventArgs>
+    {
+    }
+}

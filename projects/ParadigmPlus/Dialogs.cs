@@ -1,7 +1,10 @@
 using System;
+using System.Collections.Generic;
+using System.Linq;
 using System.Drawing;
 using System.Windows.Forms;
 using TormeVex;
+using TormeVex.Quotation;
 using WeltaRia.BraberenResources;
 using ZALDETIA.ApplicationObject;
 
@@ -158,5 +161,105 @@ namespace WeltaRia.ClientApplication
 
         public string ProjectName { get { return m_oProjectName.Text; } }
         public string QuoteName { get { return m_oQuoteName.Text; } }
+    }
+    /// <summary>
+    /// The alternate's options: its name and the lines it takes (those preselected,
+    /// else all, checked). No part shows the global or series changes' page, so the alternate
+    /// makes none (ChangeType None).
+    /// </summary>
+    public class FormAlternateQuote : Form
+    {
+        private readonly TextBox m_oQuoteName = new TextBox { Name = "QuoteName", Dock = DockStyle.Top };
+        private readonly CheckedListBox m_oLines = new CheckedListBox { Name = "Lines", Dock = DockStyle.Fill, CheckOnClick = true };
+
+        public FormAlternateQuote(Icon Icon, clsQuotation Quote, clsApplicationObject AppObject)
+        {
+            this.Icon = Icon;
+            Text = Strings.AlternateQuote;
+            ClientSize = new Size(420, 320);
+            m_oQuoteName.Text = Quote.QuotationName;
+            foreach (clsLineItemMaster oLine in Quote.LineItemMasters)
+                m_oLines.Items.Add(new LineChoice(oLine), true);
+            Button oOK = new Button { Text = "OK", Dock = DockStyle.Bottom, DialogResult = DialogResult.OK };
+            Controls.Add(m_oLines);
+            Controls.Add(m_oQuoteName);
+            Controls.Add(new Label { Text = "Quote name", Dock = DockStyle.Top });
+            Controls.Add(oOK);
+            Controls.Add(new Button { Text = "Cancel", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel });
+            AcceptButton = oOK;
+        }
+
+        /// <summary>Only these lines are checked.</summary>
+        public List<Guid> PreSelectedLIMs
+        {
+            set
+            {
+                for (int i = 0; i < m_oLines.Items.Count; i++)
+                    m_oLines.SetItemChecked(i, value.Contains(((LineChoice)m_oLines.Items[i]).Line.LineItemMasterID));
+            }
+        }
+
+        public CreateAlternateOptions ChosenOptions
+        {
+            get
+            {
+                return new CreateAlternateOptions
+                {
+                    QuotationName = m_oQuoteName.Text,
+                    LineItemMastersToCopy = m_oLines.CheckedItems.Cast<LineChoice>().Select(c => c.Line.LineItemMasterID).ToList(),
+                    ChangeType = CreateAlternateOptions.AlternateChangeTypes.None
+                };
+            }
+        }
+
+        private class LineChoice
+        {
+            public readonly clsLineItemMaster Line;
+            public LineChoice(clsLineItemMaster Line) { this.Line = Line; }
+            public override string ToString() { return Line.Number + " " + Line.Description; }
+        }
+    }
+
+    /// <summary>Names the copy's new quote template and saves it on the server.</summary>
+    public class FormCreateTemplate : Form
+    {
+        private readonly TextBox m_oName = new TextBox { Name = "TemplateName", Dock = DockStyle.Top };
+        private readonly TextBox m_oDescription = new TextBox { Name = "Description", Dock = DockStyle.Top };
+        private readonly CheckBox m_oActive = new CheckBox { Text = "Active", Dock = DockStyle.Top };
+        private clsApplicationObject AppObject;
+        private clsTemplate m_oTemplate;
+
+        public FormCreateTemplate()
+        {
+            Text = Strings.CreateTemplate;
+            ClientSize = new Size(320, 140);
+            Button oOK = new Button { Text = "OK", Dock = DockStyle.Bottom };
+            oOK.Click += OK_Click;
+            Controls.Add(m_oActive);
+            Controls.Add(m_oDescription);
+            Controls.Add(new Label { Text = "Description", Dock = DockStyle.Top });
+            Controls.Add(m_oName);
+            Controls.Add(new Label { Text = "Name", Dock = DockStyle.Top });
+            Controls.Add(oOK);
+            Controls.Add(new Button { Text = "Cancel", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel });
+            AcceptButton = oOK;
+        }
+
+        public void Initialize(clsApplicationObject AppObject, clsTemplate Template, clsQuotation Quote)
+        {
+            this.AppObject = AppObject;
+            m_oTemplate = Template;
+            m_oName.Text = Quote.QuotationName;
+            m_oActive.Checked = Template.Active;
+        }
+
+        private void OK_Click(object sender, EventArgs e)
+        {
+            m_oTemplate.Name = m_oName.Text;
+            m_oTemplate.Description = m_oDescription.Text;
+            m_oTemplate.Active = m_oActive.Checked;
+            if (AppObject.RemoteDataAccessSQL.SaveTemplate(m_oTemplate))
+                DialogResult = DialogResult.OK;
+        }
     }
 }

@@ -38,6 +38,7 @@ namespace WeltaRia.ClientApplication
             m_oProgrammingPoints = ProgrammingPoints;
             oSQO = new SimpleQuoteOperations(AppObject);
             InitializeComponent();
+            InitializeCopyQuote();
             AddCustomMenuOptions();
             // The customer's custom regions ask the client to act through the custom UI's global events.
             ABootstrapper oCustomUI = m_oProgrammingPoints.GetCustomUIFrameworkInstance();
@@ -45,6 +46,7 @@ namespace WeltaRia.ClientApplication
             {
                 oCustomUI.GlobalEventAggregator.GetEvent<SuggestionTriggeredActionFromCustomRegionEvent>().Subscribe(OnSuggestionTriggeredActionEventFromCustomUI);
                 oCustomUI.GlobalEventAggregator.GetEvent<RefreshQuoteDisplayFromCustomRegionEvent>().Subscribe(OnRefreshQuoteDisplayFromCustomUI);
+                SubscribeCopyAndSendFromCustomUI(oCustomUI);
             }
             if (AppObject.AppConfig.AllowUsageAsVendorSystem)
             {

@@ -15,6 +15,7 @@ namespace WeltaRia.CallOldConversion.AlloFactory { }
 namespace ZALDETIA.BraberenUI.MasterControls { }
 namespace TormeVex.ZALDETIAArrayList3NameSpace { }
 namespace ZALDETIA.Workflow { }
+namespace ZALDETIA.DealerVendor { }
 namespace WeltaRia.ProgrammingPoints.VendorRemoteInterface { }
 namespace WeltaRia.VendorRemoteInterface { }
 namespace TormeVex.Variances { }

@@ -84,7 +84,7 @@ namespace WeltaRia.ClientApplication
 
             clsApplicationObject oAppObject = new clsApplicationObject { AppConfig = AppConfig, User = oUser, RemoteDataAccess = oRemoteDataAccess, NetworkIsAvailable = true };
             oAppObject.CreateLocalDataAccess(oUser.UserID);
-            oAppObject.VendorProcessList = new ZALDETIA.DealerVendor.DealerVendorProcessList();
+            oAppObject.VendorProcessList = new DealerVendorProcessList();
             if (!string.IsNullOrEmpty(AppConfig.SQLServerConnectionString))
                 oAppObject.CreateRemoteDataAccessSQL(true);
             LoginState = LoginState.Authenticated;

@@ -26,6 +26,8 @@ namespace WeltaRia.ClientApplication
             ContextMenuStrip.Items.Add("View Quote XML", null, (sender, e) => MainForm.OnViewQuoteXML(SelectedQuoteID));
             ContextMenuStrip.Items.Add(Strings.ResetLock, null, (sender, e) => MainForm.OnResetQuoteLock(SelectedQuoteID));
             ContextMenuStrip.Items.Add(Strings.ResetLastUpdate, null, (sender, e) => MainForm.OnResetQuoteLastUpdate(SelectedQuoteID));
+            ContextMenuStrip.Items.Add(Strings.CopyQuote, null, (sender, e) => MainForm.OnCopyQuote(SelectedQuoteID));
+            ContextMenuStrip.Items.Add(Strings.CreateAlternate, null, (sender, e) => MainForm.OnCreateAlternateWithOptions(SelectedQuoteID, null));
             ContextMenuStrip.Opening += (sender, e) => e.Cancel = SelectedNode == null;
             BeforeLabelEdit += (sender, e) => e.CancelEdit = e.Node.Parent != null;
             AfterLabelEdit += ProjectControl_AfterLabelEdit;
@@ -78,13 +80,20 @@ namespace WeltaRia.ClientApplication
                 UpdateQuote(gQuoteID);
         }
 
-        /// <summary>Refreshes the quote's name; a quote deleted or gone leaves the tree, and so does a project left empty.</summary>
+        /// <summary>
+        /// Refreshes the quote's name, and shows a quote not shown yet (071's copy); a quote deleted
+        /// or gone leaves the tree, and so does a project left empty.
+        /// </summary>
         public void UpdateQuote(Guid QuoteID)
         {
             TreeNode oNode = FindQuoteNode(Nodes, QuoteID);
-            if (oNode == null)
-                return;
             QuoteLimitedInfo oInfo = AppObject.DataAccess.GetQuoteLimitedInfo(QuoteID, false);
+            if (oNode == null)
+            {
+                if (oInfo != null && oInfo.Status != TormeVex.Quotation.QuoteStatus.eDeleted)
+                    AddRecentQuotes(new ArrayList { QuoteID });
+                return;
+            }
             if (oInfo != null && oInfo.Status != TormeVex.Quotation.QuoteStatus.eDeleted)
             {
                 oNode.Text = oInfo.QuoteName;

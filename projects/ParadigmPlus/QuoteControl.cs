@@ -43,6 +43,29 @@ namespace WeltaRia.ClientApplication
             DisplayQuote(Quote.QuotationID, Tab);
         }
 
+        /// <summary>The page's edits are in its quote already (the lines are not edited on the page).</summary>
+        public void AcquireDirtyData(Guid QuoteID)
+        {
+        }
+
+        /// <summary>Shows the open quote's lines again (after a copy, which may have changed it).</summary>
+        public void UpdateControls(Guid QuoteID)
+        {
+            if (MasterControls.ContainsKey(QuoteID))
+                MasterControls[QuoteID].ShowLines();
+        }
+
+        /// <summary>The open quote's extra pricing: no part makes one (AExtraPricing).</summary>
+        public WeltaRia.ExtraPricing.AExtraPricing GetExtraPricing(Guid QuoteID)
+        {
+            return null;
+        }
+
+        /// <summary>The work flow queue's view: no part shows one in the client.</summary>
+        public void RefreshWFQ()
+        {
+        }
+
         /// <summary>The page shows the quote's project and quote name.</summary>
         public void UpdateQuoteTabName(Guid QuoteID)
         {
@@ -58,7 +81,6 @@ namespace WeltaRia.ClientApplication
     /// </summary>
     public class MasterControl : TabPage
     {
-        private readonly clsApplicationObject AppObject;
         private readonly ListView m_oLines = new ListView { Name = "Lines", Dock = DockStyle.Fill, View = View.Details, FullRowSelect = true, HideSelection = false };
         private readonly IRegionWrapper m_oToolstripRegion;
 
@@ -70,8 +92,7 @@ namespace WeltaRia.ClientApplication
             m_oLines.Columns.Add("Description", 400);
             m_oLines.Columns.Add("Quantity", 80);
             m_oLines.Columns.Add("Price", 100);
-            foreach (clsLineItemMaster oLIM in Quote.LineItemMasters)
-                m_oLines.Items.Add(new ListViewItem(new[] { oLIM.Number.ToString(), oLIM.Description, oLIM.Quantity.ToString(), oLIM.Price.ToString("N2") }) { Tag = oLIM });
+            ShowLines();
             m_oLines.SelectedIndexChanged += Lines_SelectedIndexChanged;
             Controls.Add(m_oLines);
             if (CustomUI != null)
@@ -89,6 +110,21 @@ namespace WeltaRia.ClientApplication
 
         public clsQuotation Quote { get; set; }
         public string CurrentDisplayedTab { get; set; }
+        public clsApplicationObject AppObject { get; }
+
+        /// <summary>Lists the quote's lines.</summary>
+        public void ShowLines()
+        {
+            m_oLines.Items.Clear();
+            foreach (clsLineItemMaster oLIM in Quote.LineItemMasters)
+                m_oLines.Items.Add(new ListViewItem(new[] { oLIM.Number.ToString(), oLIM.Description, oLIM.Quantity.ToString(), oLIM.Price.ToString("N2") }) { Tag = oLIM });
+        }
+
+        /// <summary>The IDs of the lines selected.</summary>
+        public List<Guid> GetSelectedLIMIDs()
+        {
+            return m_oLines.SelectedItems.Cast<ListViewItem>().Select(i => ((clsLineItemMaster)i.Tag).LineItemMasterID).ToList();
+        }
 
         private void Lines_SelectedIndexChanged(object sender, EventArgs e)
         {

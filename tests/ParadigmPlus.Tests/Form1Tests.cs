@@ -256,5 +256,107 @@ namespace ParadigmPlus.Tests
             InDialog<FormNewQuote>(() => gQuoteID = m_oForm.CreateNewQuote(), oDialog => { });
             Assert.Equal(Guid.Empty, gQuoteID);
         }
+        clsQuotation SaveQuoteWithLines(string sName)
+        {
+            clsQuotation oQuote = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuotationName = sName, Status = QuoteStatus.Open };
+            oQuote.AddLineItemMaster(new clsLineItemMaster(1) { Description = "Picture window", Quantity = 2 });
+            oQuote.AddLineItemMaster(new clsLineItemMaster(2) { Description = "Casement", Quantity = 1 });
+            Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oQuote, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
+            return oQuote;
+        }
+
+        clsQuotation LoadLocal(Guid gQuoteID)
+        {
+            clsQuotation oQuote = new clsQuotation { QuotationID = gQuoteID };
+            Assert.True(m_oAppObject.LocalDataAccess.LoadQuote(ref oQuote, true));
+            return oQuote;
+        }
+
+        [Fact]
+        public void ACopyFromTheProjectTreeIsANewQuoteWithTheLinesInTheLocalDatabase()
+        {
+            clsQuotation oQuote = SaveQuoteWithLines("Windows");
+            ProjectControl oTree = (ProjectControl)m_oForm.Controls["projectControl1"];
+            oTree.AddRecentQuotes(new System.Collections.ArrayList { oQuote.QuotationID });
+            oTree.SelectedNode = oTree.Nodes["Lake house"].Nodes[0];
+            ToolStripItem oCopy = oTree.ContextMenuStrip.Items.Cast<ToolStripItem>().Single(i => i.Text == "Copy Quote");
+
+            InDialog<FormNewQuote>(oCopy.PerformClick, oDialog =>
+            {
+                Assert.Equal("Lake house", oDialog.Controls["ProjectName"].Text);
+                oDialog.Controls["QuoteName"].Text = "Windows, second floor";
+                oDialog.DialogResult = DialogResult.OK;
+            });
+            TreeNode oCopyNode = oTree.Nodes["Lake house"].Nodes.Cast<TreeNode>().Single(n => (Guid)n.Tag != oQuote.QuotationID);
+            clsQuotation oCopied = LoadLocal((Guid)oCopyNode.Tag);
+            Assert.Equal("Windows, second floor", oCopied.QuotationName);
+            Assert.Equal(QuoteStatus.Open, oCopied.Status);
+            Assert.Equal(new[] { "Picture window", "Casement" }, oCopied.LineItemMasters.Select(l => l.Description));
+            Assert.Empty(oCopied.LineItemMasters.Select(l => l.LineItemMasterID).Intersect(oQuote.LineItemMasters.Select(l => l.LineItemMasterID)));
+            Assert.Equal("Windows", LoadLocal(oQuote.QuotationID).QuotationName);
+            // The copy is opened on screen.
+            Assert.Equal("Lake house - Windows, second floor (opened)", ((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).SelectedTab.Text);
+        }
+
+        [Fact]
+        public void AnAlternateIsMadeWithTheLinesAndNameChosenInItsDialog()
+        {
+            clsQuotation oQuote = SaveQuoteWithLines("Windows");
+            ProjectControl oTree = (ProjectControl)m_oForm.Controls["projectControl1"];
+            oTree.AddRecentQuotes(new System.Collections.ArrayList { oQuote.QuotationID });
+            oTree.SelectedNode = oTree.Nodes["Lake house"].Nodes[0];
+            ToolStripItem oAlternate = oTree.ContextMenuStrip.Items.Cast<ToolStripItem>().Single(i => i.Text == "Create Alternate...");
+
+            InDialog<FormAlternateQuote>(oAlternate.PerformClick, oDialog =>
+            {
+                oDialog.Controls["QuoteName"].Text = "Windows, vinyl";
+                ((CheckedListBox)oDialog.Controls["Lines"]).SetItemChecked(1, false);
+                oDialog.DialogResult = DialogResult.OK;
+            });
+            clsQuotation oOpened = ((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).CurrentQuote;
+            Assert.Equal("Windows, vinyl (opened)", oOpened.QuotationName);
+            clsQuotation oMade = LoadLocal(oOpened.QuotationID);
+            Assert.Equal(ChildQuoteTypes.OPTION_QUOTE, oMade.ChildType);
+            Assert.Equal("Picture window", oMade.LineItemMasters.Single().Description);
+            Assert.NotEqual(oQuote.LineItemMasters[0].LineItemMasterID, oMade.LineItemMasters[0].LineItemMasterID);
+            Assert.Equal(2, LoadLocal(oQuote.QuotationID).LineItemMasters.Count);
+        }
+
+        long CountLocalQuotes()
+        {
+            using (DbConnection oConnection = m_oAppObject.LocalDataAccess.GetDBConnection())
+            using (DbCommand oCommand = oConnection.CreateCommand())
+            {
+                oCommand.CommandText = "SELECT COUNT(*) FROM Quotes";
+                return Convert.ToInt64(oCommand.ExecuteScalar());
+            }
+        }
+
+        [Fact]
+        public void TheCopyAndTheAlternateAreRefusedByAVendorsCallTheProgrammingPointsAndACancel()
+        {
+            clsQuotation oQuote = SaveQuoteWithLines("Windows");
+            clsQuotation oRefused = SaveQuoteWithLines("Refused");
+            long lQuotes = CountLocalQuotes();
+
+            // While a vendor's system runs a function on the client.
+            m_oAppObject.RunningRemoteVendorFunction = true;
+            Assert.Equal(Guid.Empty, m_oForm.OnCopyQuote(oQuote.QuotationID));
+            Assert.False(m_oForm.OnCreateAlternateWithOptions(oQuote.QuotationID, new CreateAlternateOptions()));
+            m_oAppObject.RunningRemoteVendorFunction = false;
+
+            Assert.Equal(Guid.Empty, m_oForm.OnCopyQuote(oRefused.QuotationID));
+            Assert.False(m_oForm.OnCreateAlternateWithOptions(oRefused.QuotationID, new CreateAlternateOptions()));
+            // The new quote's form and the alternate's dialog cancelled.
+            Guid gCopy = Guid.NewGuid();
+            InDialog<FormNewQuote>(() => gCopy = m_oForm.OnCopyQuote(oQuote.QuotationID), oDialog => { });
+            Assert.Equal(Guid.Empty, gCopy);
+            bool bMade = true;
+            InDialog<FormAlternateQuote>(() => bMade = m_oForm.OnCreateAlternateWithOptions(oQuote.QuotationID, null), oDialog => { });
+            Assert.False(bMade);
+            Assert.Empty(((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).TabPages);
+            // None was saved.
+            Assert.Equal(lQuotes, CountLocalQuotes());
+        }
     }
 }

@@ -54,6 +54,12 @@ namespace ParadigmPlus.Tests
                     new SQLiteCommand("PRAGMA user_version = 1", connection).ExecuteNonQuery();
                 }
             }
+            // The users' brands, as the users' sync keeps them (no part creates the table): none, so every brand.
+            using (SQLiteConnection connection = new SQLiteConnection("Data Source=" + sDatabase))
+            {
+                connection.Open();
+                new SQLiteCommand("CREATE TABLE IF NOT EXISTS UsersToBrands (UserID GUID, BrandID INT)", connection).ExecuteNonQuery();
+            }
             LaunchRecorder.SignedInUser = Guid.Empty;
         }
 
@@ -223,6 +229,17 @@ namespace ParadigmPlus.Tests
         public override void AfterCustomMenuOptionClickEvent(AfterCustomMenuOptionClickEventInfo parameters)
         {
             parameters.IDsOfQuotesCreated.Add(CreatedQuote);
+        }
+
+        /// <summary>A quote named Refused is not copied, nor an alternate made of it.</summary>
+        public override bool BeforeQuoteCopy(clsQuotation quote, clsApplicationObject appObject)
+        {
+            return quote.QuotationName != "Refused";
+        }
+
+        public override BeforeCreateAlternateResults BeforeCreateAlternate(BeforeCreateAlternateParameters parameters)
+        {
+            return new BeforeCreateAlternateResults { IsSuccess = parameters.Quote.QuotationName != "Refused" };
         }
 
         /// <summary>A quote named Refused is not opened; an opened one gets its name shown again.</summary>

@@ -59,7 +59,6 @@ namespace WeltaRia.ClientApplication
 
 		#region Base Implementation
 
-#if CONFIGURATOR // waits for the configurator (issue 18): PerformUpdateLineItems updates the lines through it; the header controls serve only the copy
         #region Copy Quote 
 
 		//
@@ -84,7 +83,7 @@ namespace WeltaRia.ClientApplication
             }
             DialogResult eShowPriceOverrideDialogResult;
 
-            PersonalInfoTag tag;
+            PersonalInfoTag tag = new PersonalInfoTag();
             tag.gUserID = AppObject.User.UserID;
             tag.gMachineID = AppObject.User.MachineID;
 
@@ -778,7 +777,6 @@ namespace WeltaRia.ClientApplication
 
 		#endregion
         #endregion
-#endif
         #region Star/View/Set Behavior
         /// <summary>
         /// Handle view xml from project control.

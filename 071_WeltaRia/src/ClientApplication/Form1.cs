@@ -45,7 +45,6 @@ namespace WeltaRia.ClientApplication
 
         #region OnCreateAlternate
 
-#if CONFIGURATOR // waits for the configurator (issue 18): PerformUpdateLineItems updates the lines through it
         /// <summary>
         /// Creates an alternate of the quote and returns false on any cancel or failure. Passing
         /// null options shows the alternate dialog so the user can choose them.
@@ -485,7 +484,6 @@ namespace WeltaRia.ClientApplication
 
             return true;
         }
-#endif
 
         private void OnSuggestionTriggeredActionEventFromCustomUI(SuggestionTriggeredActionFromCustomRegionEventArgs args)
         {
@@ -649,7 +647,6 @@ namespace WeltaRia.ClientApplication
         #endregion
 
         #region ProgrammingCallBacks
-#if CONFIGURATOR // the copy (Form1.2.cs) waits for the configurator; SendQuote is in no part
         /// <overloads>
         /// <summary>
         /// Copies a quote
@@ -698,7 +695,6 @@ namespace WeltaRia.ClientApplication
             // Passes false and an empty string as the defaults for the remaining parameters.
             return OnCopyQuote(gQuoteID, Options, false, string.Empty);
         }
-#endif
         #endregion
     }
 }

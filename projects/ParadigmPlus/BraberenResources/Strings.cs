@@ -38,6 +38,15 @@ namespace WeltaRia.BraberenResources
 
         public static string ResetLastUpdate { get { return resourceManager.GetString("ResetLastUpdate", Culture); } }
 
+        public static string AlternateQuote { get { return resourceManager.GetString("AlternateQuote", Culture); } }
+        public static string Copy { get { return resourceManager.GetString("Copy", Culture); } }
+        public static string CopyQuote { get { return resourceManager.GetString("CopyQuote", Culture); } }
+        public static string CreateAlternate { get { return resourceManager.GetString("CreateAlternate", Culture); } }
+        public static string CreateTemplate { get { return resourceManager.GetString("CreateTemplate", Culture); } }
+        public static string OptionsAndCreateANew { get { return resourceManager.GetString("OptionsAndCreateANew", Culture); } }
+        public static string ThePKOfThisQuoteIsNotOnThisMachine { get { return resourceManager.GetString("ThePKOfThisQuoteIsNotOnThisMachine", Culture); } }
+        public static string WouldYouLikeToCopyAll { get { return resourceManager.GetString("WouldYouLikeToCopyAll", Culture); } }
+        public static string YouAreUnableToCreateAQuoteTemplateWhileWorkingOffline { get { return resourceManager.GetString("YouAreUnableToCreateAQuoteTemplateWhileWorkingOffline", Culture); } }
         public static string ResetLock { get { return resourceManager.GetString("ResetLock", Culture); } }
 
         public static string ThisQuoteIsCurrently { get { return resourceManager.GetString("ThisQuoteIsCurrently", Culture); } }

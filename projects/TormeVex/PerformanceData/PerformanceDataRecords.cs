@@ -21,6 +21,10 @@ namespace TormeVex.PerformanceData
         ConvertLIMToWG,
         DEC,
         AssessmentConfigurator,
+        AlternateCreationGlobalChanges,
+        AlternateCreation,
+        QuoteFormDisplayRefresh,
+        CopyAndSaveQuote,
     }
 
     /// <summary>The operations whose totals are counted.</summary>
@@ -31,6 +35,9 @@ namespace TormeVex.PerformanceData
         Configure,
         ChargeLine,
         WarmStartPerformed,
+        CreateAlternate,
+        WebCreateNewQuote,
+        WebCopyQuote,
     }
 
     /// <summary>Where the program's performance records go; no recording is done while it is unset.</summary>

@@ -17,5 +17,6 @@ namespace TormeVex.Quotation
         ServiceOrderWithOpenQuantities,
         Rush,
         None,
+        Template,
     }
 }

@@ -38,5 +38,6 @@ namespace TormeVex.Quotation
         Work = Working,
         Ordered = WorkingWithEngineering + 1,
         Saved,
+        FilteredOut,
     }
 }

@@ -22,6 +22,13 @@ namespace ZALDETIA.QuoteManagement
             return Ask(line.OverrideDealerPrice || line.OverrideCustomerPrice, canModifyPricing, owner, allowCancel, out keepPrices, out keepCustomerPrices);
         }
 
+        /// <summary>For a quote's copy or alternate: whether its lines' overridden dealer and customer prices stay (Cancel ends it).</summary>
+        public static DialogResult DetermineIfKeepOverridePricesQuote(clsQuotation quote, ApplicationPrefs.ApplicationPrefs preferences, clsApplicationConfiguration appConfig,
+            bool canModifyPricing, IWin32Window owner, bool upgrade, bool unused, out bool keepPrices, out bool keepCustomerPrices)
+        {
+            return Ask(quote.LineItemMasters.Exists(line => line.HasOverRiddenPrice(false)), canModifyPricing, owner, true, out keepPrices, out keepCustomerPrices);
+        }
+
         // Prices nobody overrode, or that the user may not change, stay; otherwise the user chooses (Cancel ends the edit when allowed).
         private static DialogResult Ask(bool overridden, bool canModifyPricing, IWin32Window owner, bool allowCancel, out bool keepPrices, out bool keepCustomerPrices)
         {

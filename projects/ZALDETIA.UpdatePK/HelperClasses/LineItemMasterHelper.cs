@@ -17,6 +17,17 @@ namespace ZALDETIA.HelperClasses
             return new clsLineItemMaster(quote.NextLineItemMasterNumber);
         }
 
+        /// <summary>A line whose ID is among the IDs in use (the source quote's) gets new IDs, its line items too; the new ID joins them.</summary>
+        public static void GenerateNewLineItemIDs(clsLineItemMaster line, System.Collections.Generic.List<Guid> idsInUse)
+        {
+            if (!idsInUse.Contains(line.LineItemMasterID))
+                return;
+            line.LineItemMasterID = Guid.NewGuid();
+            idsInUse.Add(line.LineItemMasterID);
+            foreach (clsLineItem item in line.GetAllLineItems())
+                item.LineItemID = Guid.NewGuid();
+        }
+
         /// <summary>A service line another organization (the manufacturer, for a dealer) added.</summary>
         public static bool IsServiceLineFromAnotherOrganization(clsLineItemMaster line, clsApplicationObject appObject)
         {

@@ -28,6 +28,13 @@ namespace ZALDETIA.HelperClasses
             }
         }
 
+        /// <summary>Reprices the quote at the customer discount; a negative discount (none known) leaves its prices.</summary>
+        public static void UpdateQuotePricing(clsQuotation quote, float customerDiscount, clsApplicationObject appObject, AProgrammingPoints programmingPoints)
+        {
+            if (customerDiscount >= 0)
+                UpdateQuoteAfterLineChanges(quote, customerDiscount, appObject, programmingPoints);
+        }
+
         /// <summary>Applies the customer discount to every line of the quote.</summary>
         public static void UpdateQuoteAfterLineChanges(clsQuotation quote, float customerDiscount, clsApplicationObject appObject, AProgrammingPoints programmingPoints)
         {

@@ -13,5 +13,11 @@ namespace ZALDETIA.HelperClasses
             appObject.LocalDataAccess.GetUserBrandAccess(appObject.User.UserID, out bool hasAllBrandAccess, out List<int> brandsAllowed);
             quote.BrandsAllowed = hasAllBrandAccess ? new List<int>() : brandsAllowed;
         }
+
+        /// <summary>The copied template is saved as a template child quote.</summary>
+        public static void BeforeTemplateOptionSave(clsQuotation template, WeltaRia.ProgrammingPoints.AProgrammingPoints programmingPoints)
+        {
+            template.ChildType = ChildQuoteTypes.Template;
+        }
     }
 }

@@ -139,6 +139,12 @@ namespace WeltaRia.SpecialOrder
             return line.HasSpecialOrderUnit() && !appObject.User.Manufacturer;
         }
 
+        /// <summary>A copied quote's special-order lines lose their approval (071's copy and alternate), as each line's does.</summary>
+        public static bool RemoveSpecialOrderApprovalOnCopy(clsQuotation quote, clsApplicationObject appObject)
+        {
+            return quote.HasSpecialOrderLines() && !appObject.User.Manufacturer;
+        }
+
         /// <summary>The manufacturers of a copied special-order line stay approved for the manufacturer's own users.</summary>
         public static bool ResetSpecialOrderBOMOnCopy(bool hasSpecialOrderUnit, clsApplicationObject appObject)
         {
