@@ -20,6 +20,7 @@ namespace ZALDETIA.LocalDataAccess
             "CREATE TABLE IF NOT EXISTS QuotesToQuotes (ParentQuoteID GUID, ChildQuoteID GUID, comment TEXT, Parentquotenumber TEXT, Childquotenumber TEXT, ChildType INT)",
             "CREATE TABLE IF NOT EXISTS Messages (MessageID GUID PRIMARY KEY, UserID GUID, MessageName TEXT, MessageText TEXT, MessageDate DATETIME, " +
             "BackGroundProcessing INT, DisplayMessageToUser INT, ProcessingFinished INT, MessageRead INT, ErrorOccurred INT, ErrorMessage TEXT, ReasonCode INT)",
+            "CREATE TABLE IF NOT EXISTS UsersToBrands (UserID GUID, BrandID INT)",
             "CREATE TABLE IF NOT EXISTS ExcludedDates (ID INTEGER PRIMARY KEY, ExcludedDay DATETIME)",
             "CREATE TABLE IF NOT EXISTS PresetDiscountEffectiveDates (PresetDiscountID GUID, Value REAL, StartDate DATETIME, EndDate DATETIME, LastUpdated DATETIME)",
             cClientsTable,

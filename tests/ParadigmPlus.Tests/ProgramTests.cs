@@ -54,12 +54,6 @@ namespace ParadigmPlus.Tests
                     new SQLiteCommand("PRAGMA user_version = 1", connection).ExecuteNonQuery();
                 }
             }
-            // The users' brands, as the users' sync keeps them (no part creates the table): none, so every brand.
-            using (SQLiteConnection connection = new SQLiteConnection("Data Source=" + sDatabase))
-            {
-                connection.Open();
-                new SQLiteCommand("CREATE TABLE IF NOT EXISTS UsersToBrands (UserID GUID, BrandID INT)", connection).ExecuteNonQuery();
-            }
             LaunchRecorder.SignedInUser = Guid.Empty;
         }
 
