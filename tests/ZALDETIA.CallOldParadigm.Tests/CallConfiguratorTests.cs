@@ -33,8 +33,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
                         "INSERT INTO Configurators VALUES ('" + configuratorID + "', 1, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
                         "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 100, 2, 'PK100'), ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 2, 'PK101');" +
                         "CREATE TABLE BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT);" +
-                        "CREATE TABLE TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased TEXT);" +
-                        "CREATE TABLE UsersToBrands (UserID TEXT, BrandID INT);";
+                        "CREATE TABLE TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased TEXT);";
                     command.ExecuteNonQuery();
                 }
                 ConfiguratorStruct newest = localData.GetNewestVersion(configuratorID);
@@ -72,7 +71,6 @@ namespace ZALDETIA.CallOldParadigm.Tests
                         "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 100, 2, 'PK100', 1), ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 2, 'PK101', " + (int)LocalDataAccessTypes.OLEDB + ");" +
                         "CREATE TABLE BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT);" +
                         "CREATE TABLE TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased TEXT);" +
-                        "CREATE TABLE UsersToBrands (UserID TEXT, BrandID INT);" +
                         "INSERT INTO BrandVersions VALUES (1, 101, 0, 101), (1, 101, 1, 101);";
                     command.ExecuteNonQuery();
                 }
@@ -217,7 +215,6 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 4, 'PK101', " + (int)LocalDataAccessTypes.OLEDB + ", " + (int)CompiledPKDLLTypes.VBNET + ")",
                 "CREATE TABLE BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT)",
                 "CREATE TABLE TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased TEXT)",
-                "CREATE TABLE UsersToBrands (UserID TEXT, BrandID INT)",
                 "INSERT INTO BrandVersions VALUES (0, 101, 0, 101)");
             ConfiguratorStruct newest = localData.GetNewestVersion(configuratorID);
 
