@@ -7,10 +7,22 @@ namespace WeltaRia.BusinessLogic
 {
     public partial class AddFormBusinessLogic
     {
-        /// <summary>The new window set stacks beside the unit of the first mulling site: that unit is the one it aligns to.</summary>
+        /// <summary>
+        /// The new window set stacks beside the unit of the first mulling site: that unit is the one
+        /// it aligns to. A mull is made for each site (the first the new mull), and the brand's
+        /// window set set-up may change them and the new set's mull choices before the stacking
+        /// rules are shown.
+        /// </summary>
         public void PerformSideBySideInitialLogic(SideBySideStackingParams parameters)
         {
-            parameters.BeforeStackingRulesDisplayed.LowerWindowset = parameters.MullingSites.Count > 0 ? parameters.MullingSites[0].Windowset : null;
+            var rules = parameters.BeforeStackingRulesDisplayed;
+            rules.LowerWindowset = parameters.MullingSites.Count > 0 ? parameters.MullingSites[0].Windowset : null;
+            foreach (MullingSite site in parameters.MullingSites)
+            {
+                rules.NewMulls.Add(CreateMullForStacking(rules.WindowGroup, parameters.NewWindowset));
+            }
+            rules.NewMull = rules.NewMulls.Count > 0 ? rules.NewMulls[0] : null;
+            BusinessLogicStacking.RunWindowsetInitialSetup(rules.WindowGroup, "BeforeStackingRulesDisplayed2", rules);
         }
 
         /// <summary>The new window set joins the group next to the unit it stacks beside (after it for a site on its right), with its top.</summary>
@@ -43,7 +55,7 @@ namespace WeltaRia.BusinessLogic
         }
 
         /// <summary>
-        /// Joins the new window set to the unit of each mulling site with a vertical mull, the new
+        /// Joins the new window set to the unit of each mulling site with its mull, the new
         /// set placed on that side past the mull (unless the user aligned it on stacking points,
         /// which placed its mulls already). Unless the user's centre stacking is kept, it is not centre stacked.
         /// </summary>
@@ -61,9 +73,10 @@ namespace WeltaRia.BusinessLogic
                 return;
             }
 
-            foreach (MullingSite site in parameters.MullingSites)
+            for (var i = 0; i < parameters.MullingSites.Count; i++)
             {
-                var mull = CreateMullForStacking(windowGroup, newWindowset);
+                var site = parameters.MullingSites[i];
+                var mull = parameters.BeforeStackingRulesDisplayed.NewMulls[i];
                 var left = site.OnRight ? site.Windowset : newWindowset;
                 var right = site.OnRight ? newWindowset : site.Windowset;
                 mull.LeftWindowSets.Add(left);

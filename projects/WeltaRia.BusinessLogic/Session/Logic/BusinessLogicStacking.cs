@@ -164,6 +164,18 @@ namespace WeltaRia.BusinessLogic
             return pcs;
         }
 
+        /// <summary>
+        /// Runs a hook of the brand's window set set-up, PK library 205's WindowsetInitialSetup, as
+        /// the window group runs its additional line items there; a group with no library loaded runs none.
+        /// </summary>
+        internal static void RunWindowsetInitialSetup(AWindowGroup windowGroup, string hook, object parameters)
+        {
+            if (windowGroup != null && windowGroup.LibraryObject != null)
+            {
+                windowGroup.LibraryObject.RunPKLibraryClassFunction(205, "WindowsetInitialSetup", hook, parameters);
+            }
+        }
+
         /// <summary>The size, in inches, of the square that marks a stacking point.</summary>
         private const float StackingPointMarkerSize = 2f;
 

@@ -35,7 +35,7 @@ namespace WeltaRia.BusinessLogic
         /// <summary>
         /// Gives the new window set the existing one's answers where it holds the same question or
         /// dimension (by backend name) and the answer is one it offers; its windows are then filled
-        /// again.
+        /// again. The brand's window set set-up runs before and after.
         /// </summary>
         public static void SyncWindowSetData(AWindowGroup windowGroup, AWindowset existing, ref AWindowset newWindowset, bool existingWindowset,
             string customDimensionNameWidth, string customDimensionNameHeight, bool syncWidths, bool syncHeight,
@@ -46,6 +46,8 @@ namespace WeltaRia.BusinessLogic
                 return;
             }
 
+            var hookParameters = new SyncWindowSetDataParameters { SourceWindowset = existing, TargetWindowset = newWindowset };
+            BusinessLogicStacking.RunWindowsetInitialSetup(windowGroup, "BeforeSyncWindowSetData", hookParameters);
             foreach (Question source in existing.LayoutQuestions)
             {
                 SyncQuestion(newWindowset, source, newWindowset.LayoutQuestions[source.BackendName]);
@@ -75,6 +77,7 @@ namespace WeltaRia.BusinessLogic
             }
 
             newWindowset.FillWindowsWrap();
+            BusinessLogicStacking.RunWindowsetInitialSetup(windowGroup, "AfterSyncWindowSetData", hookParameters);
         }
 
         private static void SyncQuestion(AVSAObject owner, Question source, Question target)
