@@ -111,10 +111,39 @@ namespace WeltaRia.ClientApplication
             BeginInvoke(new Func<Guid>(CreateNewQuote));
         }
 
-        /// <summary>A vendor's system asks to edit a quote (the host's EditQuote): it opens on screen.</summary>
+        /// <summary>
+        /// A vendor's system asks to edit a quote (the host's EditQuote): it opens on screen, and
+        /// its close hands it back to the vendor's system (the host's QuoteClosed).
+        /// </summary>
         private bool VendorHost_EditQuote(QuoteInputData InputData)
         {
-            return (bool)Invoke(new Func<bool>(() => Current_OpenQuote(InputData.QuoteID, false, null, true, true, false, false, false, string.Empty, false)));
+            return (bool)Invoke(new Func<bool>(() =>
+            {
+                if (!Current_OpenQuote(InputData.QuoteID, false, null, true, true, false, false, false, string.Empty, false))
+                    return false;
+                m_oCQ[InputData.QuoteID].OpenedByVendor = true;
+                return true;
+            }));
+        }
+
+        /// <summary>
+        /// Closes the open quote: the programming points' BeforeCloseQuote runs, its page leaves the
+        /// quote tabs, its lock is given back and AfterCloseQuote runs; a quote a vendor's system
+        /// opened is handed back to it through the host's QuoteClosed.
+        /// </summary>
+        public void CloseQuote(Guid QuoteID)
+        {
+            CurrentQuote oCurrentQuote;
+            if (!m_oCQ.TryGetValue(QuoteID, out oCurrentQuote))
+                return;
+            clsQuotation oQuote = oCurrentQuote.oCurrentOpenQuote;
+            m_oProgrammingPoints.BeforeCloseQuote(new BeforeCloseQuoteInfo(AppObject, oQuote));
+            m_oQuoteControl.RemoveQuote(QuoteID);
+            m_oCQ.Remove(QuoteID);
+            AppObject.DataAccess.UnlockQuote(QuoteID, AppObject.DataAccess.UserID);
+            m_oProgrammingPoints.AfterCloseQuote(new CloseQuoteInfo(AppObject, oQuote));
+            if (oCurrentQuote.OpenedByVendor && m_oVendorHost != null)
+                m_oVendorHost.QuoteIsClosed(oQuote);
         }
     }
 }

@@ -27,6 +27,8 @@ namespace WeltaRia.ClientApplication
         private QuoteControl m_oQuoteControl;
         private ProjectControl projectControl1;
         private MainMenu mainMenu1;
+        private MenuItem menuItemFile;
+        private MenuItem menuItemCloseQuote;
         private MenuItem menuItemTools;
         private MenuItem menuItemSetBraberenPassword;
         private MenuItem menuItemBraberenViews;
@@ -64,6 +66,8 @@ namespace WeltaRia.ClientApplication
             this.m_oQuoteControl = new QuoteControl();
             this.projectControl1 = new ProjectControl(AppObject);
             this.mainMenu1 = new MainMenu();
+            this.menuItemFile = new MenuItem();
+            this.menuItemCloseQuote = new MenuItem();
             this.menuItemTools = new MenuItem();
             this.menuItemSetBraberenPassword = new MenuItem();
             this.menuItemBraberenViews = new MenuItem();
@@ -74,7 +78,11 @@ namespace WeltaRia.ClientApplication
             this.projectControl1.Dock = DockStyle.Left;
             this.projectControl1.Width = 250;
             this.projectControl1.Name = "projectControl1";
-            this.mainMenu1.MenuItems.Add(this.menuItemTools);
+            this.mainMenu1.MenuItems.AddRange(new MenuItem[] { this.menuItemFile, this.menuItemTools });
+            this.menuItemFile.Text = "&File";
+            this.menuItemFile.MenuItems.Add(this.menuItemCloseQuote);
+            this.menuItemCloseQuote.Text = "&Close Quote";
+            this.menuItemCloseQuote.Click += new EventHandler(this.menuItemCloseQuote_Click);
             this.menuItemTools.Text = "&Tools";
             this.menuItemTools.MenuItems.AddRange(new MenuItem[] { this.menuItemSetBraberenPassword, this.menuItemBraberenViews, this.menuItemFaxQueue });
             this.menuItemSetBraberenPassword.Text = "Set Local Database &Password...";
@@ -89,8 +97,22 @@ namespace WeltaRia.ClientApplication
             this.ClientSize = new System.Drawing.Size(1024, 700);
             this.Name = "Form1";
             this.Text = string.IsNullOrEmpty(AppObject.AppConfig.ApplicationName) ? "ParadigmPlus" : AppObject.AppConfig.ApplicationName;
+            this.Load += new EventHandler(this.Form1_Load);
             this.FormClosed += new FormClosedEventHandler(this.Form1_FormClosed);
             this.ResumeLayout(false);
+        }
+
+        /// <summary>The project tree lists the local database's quotes, each with its child quotes.</summary>
+        private void Form1_Load(object sender, EventArgs e)
+        {
+            projectControl1.AddRecentQuotes(new System.Collections.ArrayList(AppObject.LocalDataAccess.GetQuoteIDs().ConvertAll(q => q.QuoteID)));
+        }
+
+        /// <summary>File > Close Quote closes the quote on screen.</summary>
+        private void menuItemCloseQuote_Click(object sender, EventArgs e)
+        {
+            if (m_oQuoteControl.CurrentQuote != null)
+                CloseQuote(m_oQuoteControl.CurrentQuote.QuotationID);
         }
 
         /// <summary>Shows the quote's changed names and marks it changed.</summary>
@@ -143,8 +165,11 @@ namespace WeltaRia.ClientApplication
             BeginInvoke(new MethodInvoker(Close));
         }
 
+        /// <summary>The quotes still open are closed with the window.</summary>
         private void Form1_FormClosed(object sender, FormClosedEventArgs e)
         {
+            foreach (Guid gQuoteID in new List<Guid>(m_oCQ.Keys))
+                CloseQuote(gQuoteID);
             if (m_oVendorHost != null)
             {
                 VendorRemoteHost.QuoteAction -= VendorHost_QuoteAction;

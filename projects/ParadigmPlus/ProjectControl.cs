@@ -57,7 +57,7 @@ namespace WeltaRia.ClientApplication
             get { return SelectedNode.Tag is Guid ? (Guid)SelectedNode.Tag : Guid.Empty; }
         }
 
-        /// <summary>Shows the quotes (their IDs) under their projects.</summary>
+        /// <summary>Shows the quotes (their IDs) under their projects, each with its child quotes.</summary>
         public void AddRecentQuotes(ArrayList QuoteIDs)
         {
             foreach (Guid gQuoteID in QuoteIDs)
@@ -68,6 +68,8 @@ namespace WeltaRia.ClientApplication
                 TreeNode oProject = Nodes[oInfo.ProjectName] ?? Nodes.Add(oInfo.ProjectName, oInfo.ProjectName);
                 oProject.Nodes.Add(new TreeNode(oInfo.QuoteName) { Tag = gQuoteID });
                 oProject.Expand();
+                if (oInfo.HasChildQuotes)
+                    ForceLoadChildren(gQuoteID);
             }
         }
 
@@ -105,7 +107,7 @@ namespace WeltaRia.ClientApplication
                 oProject.Remove();
         }
 
-        /// <summary>Shows the quote's child quotes (alternates, templates) under it.</summary>
+        /// <summary>Shows the quote's child quotes (alternates, templates) under it, but those deleted.</summary>
         public void ForceLoadChildren(Guid QuoteID)
         {
             TreeNode oNode = FindQuoteNode(Nodes, QuoteID);
@@ -114,7 +116,8 @@ namespace WeltaRia.ClientApplication
                 return;
             oNode.Nodes.Clear();
             foreach (QuoteLimitedInfo oChild in oInfo.Children)
-                oNode.Nodes.Add(new TreeNode(oChild.QuoteName) { Tag = oChild.QuoteID });
+                if (oChild.Status != TormeVex.Quotation.QuoteStatus.eDeleted)
+                    oNode.Nodes.Add(new TreeNode(oChild.QuoteName) { Tag = oChild.QuoteID });
             oNode.Expand();
         }
 

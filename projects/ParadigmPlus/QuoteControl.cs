@@ -43,6 +43,15 @@ namespace WeltaRia.ClientApplication
             DisplayQuote(Quote.QuotationID, Tab);
         }
 
+        /// <summary>Takes the quote's page out of the tabs.</summary>
+        public void RemoveQuote(Guid QuoteID)
+        {
+            MasterControl oMasterControl = MasterControls[QuoteID];
+            MasterControls.Remove(QuoteID);
+            TabPages.Remove(oMasterControl);
+            oMasterControl.Dispose();
+        }
+
         /// <summary>The page's edits are in its quote already (the lines are not edited on the page).</summary>
         public void AcquireDirtyData(Guid QuoteID)
         {

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Data.Common;
 using System.IO;
+using System.Linq;
 using TormeVex;
 using TormeVex.Quotation;
 
@@ -240,7 +241,8 @@ namespace ZALDETIA.LocalDataAccess
         }
 
         /// <summary>
-        /// Saves the quote's file, its lines' files and its status. A line stored for the quote that
+        /// Saves the quote's file, its lines' files, its status and its links to its parent and
+        /// child quotes (QuotesToQuotes, which the load reads). A line stored for the quote that
         /// it no longer holds is deleted with DeleteMissingLines, else kept in the quote file (as
         /// for a quote loaded without its lines).
         /// </summary>
@@ -268,6 +270,13 @@ namespace ZALDETIA.LocalDataAccess
                 if (Execute("UPDATE Quotes SET Status = @Status WHERE QuoteID = @QuoteID", "@Status", (int)oQD.Status, "@QuoteID", oQD.QuotationID) == 0)
                 {
                     Execute("INSERT INTO Quotes (QuoteID, Status) VALUES (@QuoteID, @Status)", "@QuoteID", oQD.QuotationID, "@Status", (int)oQD.Status);
+                }
+                foreach (QuoteRelationShip link in oQD.ParentQuotes.Concat(oQD.ChildQuotes))
+                {
+                    Execute("DELETE FROM QuotesToQuotes WHERE ParentQuoteID = @ParentQuoteID AND ChildQuoteID = @ChildQuoteID", "@ParentQuoteID", link.ParentID, "@ChildQuoteID", link.ChildID);
+                    Execute("INSERT INTO QuotesToQuotes (ParentQuoteID, ChildQuoteID, comment, Parentquotenumber, Childquotenumber, ChildType) " +
+                        "VALUES (@ParentQuoteID, @ChildQuoteID, @comment, @Parentquotenumber, @Childquotenumber, @ChildType)", "@ParentQuoteID", link.ParentID, "@ChildQuoteID", link.ChildID,
+                        "@comment", link.Comment, "@Parentquotenumber", link.ParentQuoteNumber, "@Childquotenumber", link.ChildQuoteNumber, "@ChildType", (int)link.ChildType);
                 }
                 return true;
             }

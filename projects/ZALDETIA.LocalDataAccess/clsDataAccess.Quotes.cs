@@ -149,6 +149,29 @@ namespace ZALDETIA.LocalDataAccess
             return LoadQuote(ref quote, false) ? quote.LastServerUpdate : DateTime.MinValue;
         }
 
+        /// <summary>
+        /// The local database's quotes that the project tree lists at the start: those not deleted
+        /// and no other quote's child (a child quote is shown under its parent).
+        /// </summary>
+        public TormeVex.QuoteInfoList GetQuoteIDs()
+        {
+            TormeVex.QuoteInfoList list = new TormeVex.QuoteInfoList();
+            lock (m_oLockObject)
+            {
+                using (DbConnection connection = GetDBConnection())
+                using (DbCommand command = Command("SELECT QuoteID, QuoteNumber FROM Quotes WHERE Status <> @Deleted AND QuoteID NOT IN (SELECT ChildQuoteID FROM QuotesToQuotes)",
+                    connection, new object[] { "@Deleted", (int)QuoteStatus.eDeleted }))
+                using (DbDataReader reader = command.ExecuteReader())
+                {
+                    while (reader.Read())
+                    {
+                        list.Add(new TormeVex.QuoteInfo { QuoteID = (Guid)reader["QuoteID"], QuoteNumber = reader["QuoteNumber"] as string });
+                    }
+                }
+            }
+            return list;
+        }
+
         /// <summary>Whether the local store holds the quote's file.</summary>
         public bool QuoteExists(Guid QuoteID)
         {

@@ -188,7 +188,7 @@ namespace ParadigmPlus.Tests
             m_oAppObject.RemoteDataAccessSQL = oServer.Object;
             oServer.Setup(s => s.GetFaxQueueForDisplay(Guid.Empty, FaxStatuses.Pending)).Returns(new FaxQueueDataList { new FaxQueueData { FaxNumber = "555-0100", TryCount = 2 } });
             oServer.Setup(s => s.GetAllBraberenViews(false)).Returns(new BraberenViewDBList { new BraberenViewDB { ViewID = 7, Name = "By client", BraberenViewType = BraberenViewTypes.ProjectGrid } });
-            MenuItem oTools = m_oForm.Menu.MenuItems[0];
+            MenuItem oTools = m_oForm.Menu.MenuItems.Cast<MenuItem>().Single(m => m.Text == "&Tools");
 
             InDialog<FormFaxStatus>(() => oTools.MenuItems[2].PerformClick(), oDialog =>
             {
@@ -234,6 +234,41 @@ namespace ParadigmPlus.Tests
             Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oRefused, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
             Assert.False(m_oForm.Current_OpenQuote(oRefused.QuotationID, false, null, true, true, false, false, false, string.Empty, false));
             Assert.Equal(oPage, ((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).SelectedTab);
+        }
+
+        [Fact]
+        public void FileCloseQuoteRunsTheProgrammingPointsHookAndTakesTheQuoteOffTheScreen()
+        {
+            clsQuotation oQuote = SaveQuoteWithLines("Windows");
+            Assert.True(m_oForm.Current_OpenQuote(oQuote.QuotationID, false, null, true, true, false, false, false, string.Empty, false));
+            QuoteControl oTabs = (QuoteControl)m_oForm.Controls["m_oQuoteControl"];
+            LaunchRecorder.ClosedQuote = Guid.Empty;
+
+            m_oForm.Menu.MenuItems[0].MenuItems.Cast<MenuItem>().Single(m => m.Text == "&Close Quote").PerformClick();
+            Assert.Equal(oQuote.QuotationID, LaunchRecorder.ClosedQuote);
+            Assert.Empty(oTabs.TabPages);
+            // Opened again, it is loaded again from the local database.
+            Assert.True(m_oForm.Current_OpenQuote(oQuote.QuotationID, false, null, true, true, false, false, false, string.Empty, false));
+            Assert.Equal("Windows (opened)", oTabs.CurrentQuote.QuotationName);
+        }
+
+        [Fact]
+        public void AtTheStartTheProjectTreeListsTheLocalQuotesWithTheirAlternatesUnderThem()
+        {
+            clsQuotation oQuote = SaveQuoteWithLines("Windows");
+            clsQuotation oAlternate = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuotationName = "Windows, vinyl", Status = QuoteStatus.Open };
+            oAlternate.ParentQuotes.Add(new QuoteRelationShip { ParentID = oQuote.QuotationID, ChildID = oAlternate.QuotationID, ChildType = ChildQuoteTypes.OPTION_QUOTE });
+            Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oAlternate, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
+            clsQuotation oDeleted = SaveQuoteWithLines("Doors");
+            m_oAppObject.LocalDataAccess.DeleteQuote(oDeleted.QuotationID);
+
+            using (Form1 oForm = new Form1(m_oAppObject, m_oProgrammingPoints))
+            {
+                oForm.Show();
+                TreeNode oNode = ((ProjectControl)oForm.Controls["projectControl1"]).Nodes.Cast<TreeNode>().Single().Nodes.Cast<TreeNode>().Single();
+                Assert.Equal(oQuote.QuotationID, oNode.Tag);
+                Assert.Equal(oAlternate.QuotationID, oNode.Nodes.Cast<TreeNode>().Single().Tag);
+            }
         }
 
         [Fact]
@@ -320,6 +355,9 @@ namespace ParadigmPlus.Tests
             Assert.Equal("Picture window", oMade.LineItemMasters.Single().Description);
             Assert.NotEqual(oQuote.LineItemMasters[0].LineItemMasterID, oMade.LineItemMasters[0].LineItemMasterID);
             Assert.Equal(2, LoadLocal(oQuote.QuotationID).LineItemMasters.Count);
+            // The local database links it to its quote, under which the tree shows it.
+            Assert.Equal(oMade.QuotationID, LoadLocal(oQuote.QuotationID).ChildQuotes.Single().ChildID);
+            Assert.Equal(oMade.QuotationID, oTree.Nodes["Lake house"].Nodes[0].Nodes.Cast<TreeNode>().Single().Tag);
         }
 
         long CountLocalQuotes()

@@ -45,14 +45,13 @@ namespace ParadigmPlus.Tests
                 + "\" QuoteService=\"/QuoteService.asmx\" /><settings ApplicationName=\"Quotes\" ProgrammingPointAssembly=\"ParadigmPlus.Tests\" "
                 + "ProgrammingPointClass=\"ParadigmPlus.Tests.LaunchRecorder\" AllowUsageAsVendorSystem=\"true\" /></config>");
             File.WriteAllText(Path.Combine(ProgramFolder, "FENMERO_App.ver"), "3.5.1.0");
+            // A new local database for each test: Form1 lists its quotes at the start.
             string sDatabase = Path.Combine(ProgramFolder, "Braberen.mdb");
-            if (!File.Exists(sDatabase))
+            File.Delete(sDatabase);
+            using (SQLiteConnection connection = new SQLiteConnection("Data Source=" + sDatabase))
             {
-                using (SQLiteConnection connection = new SQLiteConnection("Data Source=" + sDatabase))
-                {
-                    connection.Open();
-                    new SQLiteCommand("PRAGMA user_version = 1", connection).ExecuteNonQuery();
-                }
+                connection.Open();
+                new SQLiteCommand("PRAGMA user_version = 1", connection).ExecuteNonQuery();
             }
             LaunchRecorder.SignedInUser = Guid.Empty;
         }
@@ -148,6 +147,12 @@ namespace ParadigmPlus.Tests
                     Application.DoEvents();
                 Assert.True(oEdit.Result);
                 Assert.Equal("Lake house -  (opened)", ((QuoteControl)oForm.Controls["m_oQuoteControl"]).SelectedTab.Text);
+                // Closed on screen, it is handed back to the vendor's system.
+                oVendor.QuoteClosed += oListener.Closed;
+                oListener.OutputData = null;
+                oForm.CloseQuote(oQuote.QuotationID);
+                Assert.Contains("Lake house", oListener.OutputData);
+                oVendor.QuoteClosed -= oListener.Closed;
                 File.Delete(Path.Combine(ProgramFolder, oQuote.QuotationID.ToString()));
 
                 oAppObject.NetworkIsAvailable = false;
@@ -247,6 +252,13 @@ namespace ParadigmPlus.Tests
             oQuote.QuotationName += " (opened)";
             RefreshQuote = true;
             return true;
+        }
+
+        public static Guid ClosedQuote;
+
+        public override void BeforeCloseQuote(BeforeCloseQuoteInfo closeQuoteInfo)
+        {
+            ClosedQuote = closeQuoteInfo.Quote.QuotationID;
         }
 
         public override void BeforeLaunchBraberen(BeforeLaunchBraberenInfo launchInfo)
