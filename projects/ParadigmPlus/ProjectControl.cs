@@ -107,7 +107,7 @@ namespace WeltaRia.ClientApplication
                 oProject.Remove();
         }
 
-        /// <summary>Shows the quote's child quotes (alternates, templates) under it, but those deleted.</summary>
+        /// <summary>Shows the quote's child quotes (alternates, templates) under it; deleted ones are left out.</summary>
         public void ForceLoadChildren(Guid QuoteID)
         {
             TreeNode oNode = FindQuoteNode(Nodes, QuoteID);
