@@ -164,7 +164,7 @@ namespace WeltaRia
          ucq.SetupConfigurator(lConfigurator, useNoDomainInterface, allowParts, allowUpdatePrefs);
 
          lConfigurator.SpecialOrderUnit = false;
-         lConfigurator.LocalDataAccessType = LocalDataAccessTypes.PPDataAccess;
+         lConfigurator.LocalDataAccessType = LocalDataAccessTypes.OLEDB;
          ((WindowAndDoorConfigurator)lConfigurator).PKDataMethod = pkDataMethod;
          // DateTime.MinValue means "not given", so the configurator keeps its own default.
          if (effectiveDate != DateTime.MinValue)

@@ -25,7 +25,7 @@ namespace ZALDETIA.User
 
         /// <summary>
         /// Loads the user from its serialization: a &lt;User&gt; element whose children are the
-        /// user's fields (&lt;UserID&gt;, &lt;Manufacturer&gt;true&lt;/Manufacturer&gt;, &lt;SecurityXML&gt; with the rights
+        /// user's fields (&lt;UserID&gt;, &lt;UserName&gt;, &lt;Manufacturer&gt;True&lt;/Manufacturer&gt;, &lt;SecurityXML&gt; with the rights
         /// XML as text); fields that are absent keep their values.
         /// </summary>
         public void LoadSerialization(string xml)
@@ -41,7 +41,10 @@ namespace ZALDETIA.User
                         UserID = new Guid(field.InnerText);
                         break;
                     case "Manufacturer":
-                        Manufacturer = XmlConvert.ToBoolean(field.InnerText);
+                        Manufacturer = Convert.ToBoolean(field.InnerText);
+                        break;
+                    case "UserName":
+                        UserName = field.InnerText;
                         break;
                     case "SecurityXML":
                         SecurityXML = field.InnerText;
