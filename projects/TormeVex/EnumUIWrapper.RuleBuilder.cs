@@ -20,6 +20,13 @@ namespace TormeVex
 
         public T Value { get; private set; }
 
+        /// <summary>Each value of the enum, in its order, for a list.</summary>
+        public static EnumUIWrapper<T>[] GetValues(ResourceManager resources)
+        {
+            T[] values = (T[])Enum.GetValues(typeof(T));
+            return Array.ConvertAll(values, value => new EnumUIWrapper<T>(value, resources));
+        }
+
         public static explicit operator T(EnumUIWrapper<T> wrapper)
         {
             return wrapper.Value;

@@ -1,6 +1,6 @@
 namespace TormeVex
 {
-    /// <summary>A PK test's unit configuration and drawing as text (stored zipped in the Native members), and the configurator class it runs under.</summary>
+    /// <summary>A PK test's unit configuration, drawing and bill of materials as text (stored zipped in the Native members), and the configurator class it runs under.</summary>
     public partial class PKTest
     {
         public string UnitConfiguration
@@ -13,6 +13,12 @@ namespace TormeVex
         {
             get { return DrawingNative == null ? null : Zip.UnZipData(DrawingNative); }
             set { DrawingNative = value == null ? null : Zip.ZipData(value); }
+        }
+
+        public string BOM
+        {
+            get { return BOMNative == null ? null : Zip.UnZipData(BOMNative); }
+            set { BOMNative = value == null ? null : Zip.ZipData(value); }
         }
 
         public ConfiguratorClasses ConfiguratorClass { get; set; }

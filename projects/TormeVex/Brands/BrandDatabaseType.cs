@@ -11,5 +11,8 @@ namespace TormeVex.Brands
         AccessPPlusDB = Access,
         SQLite = SqlLite,
         SqliteDB = SqlLite,
+        MDB = Access,
+        MSAccess = Access,
+        SQLLITE = SqlLite,
     }
 }

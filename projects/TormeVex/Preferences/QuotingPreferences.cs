@@ -35,6 +35,11 @@ namespace TormeVex.Preferences
 
         public static bool CheckForTranslation { get; set; }
 
+        /// <summary>The translations of the preferences and of the global changes, as the application object reads them (not applied: TranslatePreferenceList keeps the names).</summary>
+        public static string PrefsTranslationXml { get; set; }
+
+        public static string GCsTranslationXml { get; set; }
+
 
         public Preferences.clsPreferencesList ConfiguratorPreferences { get; set; }
         public float MarginAmt { get; set; }

@@ -4,6 +4,6 @@ namespace WeltaRia.WebCommon
     {
         ProductPrice,
         TwoStepCostOnly,
-
+        None,
     }
 }
