@@ -41,10 +41,33 @@ namespace WeltaRia
             return limitations;
         }
 
-        /// <summary>The PK library's bill of materials hook: a brand's group class overrides it.</summary>
+        /// <summary>
+        /// The unit's bill of materials, anew, as the brand's bill of materials library (PK library 240's BillOfMaterials)
+        /// computes it: each window's bill, then the common's, then the whole bill's closing step. A brand without that
+        /// library leaves the bill empty.
+        /// </summary>
         public virtual void GenerateBOM()
         {
+            AVSALibrary library = CommonDLL.LibraryObject;
+            CommonDLL.MultiLevelBOM.Clear();
+            foreach (AWindow window in Windows)
+                window.MultiLevelBOM.Clear();
+            try
+            {
+                library.DataAccess.GetPKLibrary(BOMLibraryID, "BillOfMaterials");
+            }
+            catch (System.IO.FileNotFoundException)
+            {
+                return;
+            }
+            foreach (AWindow window in Windows)
+                library.RunPKLibraryClassFunction(BOMLibraryID, "BillOfMaterials", "CSAfterWindowBOMCalculated", window);
+            library.RunPKLibraryClassFunction(BOMLibraryID, "BillOfMaterials", "CSAfterCommonBOMCalculated", CommonDLL);
+            library.RunPKLibraryClassFunction(BOMLibraryID, "BillOfMaterials", "CSAfterBOMCalculated");
         }
+
+        /// <summary>The PK library of the brand's bill of materials, as its other library classes call it.</summary>
+        private const int BOMLibraryID = 240;
 
         /// <summary>The mulled group's drawing for a drawing section: its drawing for any section, as the window group's.</summary>
         public ArrayList GetPrimeContainers(object drawingSection)

@@ -17,7 +17,19 @@ namespace WeltaRia
         public bool Locked { get; set; }
         public StopTypeEnum StopType { get; set; }
         public AnswerList Answers { get; set; } = new AnswerList();
-        public Answer CurrentAnswer { get; set; }
+        private Answer _currentAnswer;
+
+        /// <summary>The selected answer; selecting a named one also sets the question's text value to its backend name.</summary>
+        public Answer CurrentAnswer
+        {
+            get { return _currentAnswer; }
+            set
+            {
+                _currentAnswer = value;
+                if (value != null && value.BackendName != null)
+                    CurrentStringValue = value.BackendName;
+            }
+        }
 
         /// <summary>The backend name of the current answer; "" when there is none.</summary>
         public string CurrentAnswerBackendName

@@ -11,7 +11,6 @@ Public Class GP25Tests
     ''' </summary>
     Private Shared Function LaidOutGP25(width As Single, height As Single, numberWide As String, numberHigh As String, division As String) As AGrillePattern
         Dim pattern = RectanglePatternTests.LoadPattern("25", width, height)
-        pattern.window.ParentWindowset = New AWindowset
         Dim pane = pattern.glass(0)
         For Each answer In {"Number Wide=" & numberWide, "Number High=" & numberHigh, "Grille Division Type=" & division}
             Dim question = pane.Questions(answer.Split("="c)(0))
@@ -32,14 +31,14 @@ Public Class GP25Tests
     <Fact>
     Public Sub LaysItsDiamondsOutBetweenTheDivisionsOfEachPaneSize()
         ' 2 wide by 1 high over 20 x 30: the diamonds' corners at the head and sill 0, 10 and 20 across.
-        Dim pattern = LaidOutGP25(20, 30, "2", "1", "Typical")
+        Dim pattern = LaidOutGP25(20, 30, "2", "1", "Custom")
         Assert.Equal("WeltaRia.GrillePattern.GP25", pattern.GetType().FullName)
         Assert.Equal({"0,0 10,30", "0,30 10,0", "10,0 20,30", "10,30 20,0"}, BarEnds(pattern))
         ' A diamond pattern of w by h counts 2wh + w + h lites.
         Assert.Equal(7.0F, pattern.glass(0).Questions("Number of Lites").CurrentFloatValue)
 
         ' 3 wide by 2 high over 36 x 48: equal daylights between bars of 3/4 (11.5 each), the side corners half way up.
-        pattern = LaidOutGP25(36, 48, "3", "2", "Typical")
+        pattern = LaidOutGP25(36, 48, "3", "2", "Custom")
         Assert.Equal({"0,0 24.125,48", "0,24 11.875,0", "0,24 11.875,48", "0,48 24.125,0", "11.875,0 36,48", "11.875,48 36,0", "24.125,0 36,24", "24.125,48 36,24"}, BarEnds(pattern))
         Assert.Equal(17.0F, pattern.glass(0).Questions("Number of Lites").CurrentFloatValue)
         For Each bar As GrilleBar In pattern.GrilleBars
@@ -49,29 +48,15 @@ Public Class GP25Tests
     End Sub
 
     <Fact>
-    Public Sub LaysNoBarsOverAPaneWhoseDivisionIsNone()
-        Assert.Empty(LaidOutGP25(36, 48, "3", "2", "None").GrilleBars)
-    End Sub
-
-    <Fact>
-    Public Sub ShowsTheSpecifyPositionsEachSpecifyTypeAsksForAndFillsThem()
-        ' 3 wide by 2 high over 36 x 48: daylight openings ask for every lite's width and height, centerline
-        ' coordinates for every bar's, a hub's width for half the pattern's (one, its value not checked).
-        For Each specify In {New With {.Type = "Daylight Opening", .Vertical = {12.0F, 12, 12}, .Horizontal = {24.0F, 24}},
-                             New With {.Type = "CL Coordinates from OS Unit", .Vertical = {12.0F, 24}, .Horizontal = {24.0F}},
-                             New With {.Type = "Hub(s) Width", .Vertical = {Single.NaN}, .Horizontal = New Single() {}}}
-            Dim pattern = LaidOutGP25(36, 48, "3", "2", "Custom Specify")
-            Dim pane = pattern.glass(0)
-            Dim question = pane.Questions("Custom Specify Type")
-            Dim original = question.Clone()
-            question.SetCurrentAnswerAndAnsweredBy(question.Answers(specify.Type))
-            pattern.QuestionChangeLogic(question, original)
-
-            For Each orientation In {New With {.Name = "Vertical", .Values = specify.Vertical}, New With {.Name = "Horizontal", .Values = specify.Horizontal}}
-                Dim shown = pane.Questions.Cast(Of Question).Where(Function(q) q.Visible AndAlso q.BackendName.StartsWith(orientation.Name & " Specify "))
-                Assert.Equal(orientation.Values.Length, shown.Count())
-                If Not orientation.Values.Contains(Single.NaN) Then Assert.Equal(orientation.Values, shown.Select(Function(q) q.CurrentFloatValue))
-            Next
+    Public Sub RefusesTheDivisionsItDoesNotOfferAOnePaneWindow()
+        ' None is never offered for a single pane, nor Custom Specify by GP25's joinery, nor Typical without
+        ' the brand's standard numbers: each falls back to the first offered division, and the pane keeps its bars.
+        For Each refused In {"None", "Custom Specify", "Typical"}
+            Dim pattern = LaidOutGP25(36, 48, "3", "2", refused)
+            Dim division = pattern.glass(0).Questions("Grille Division Type")
+            Assert.Equal("Custom", division.CurrentAnswer.BackendName)
+            Assert.Equal("Custom", division.CurrentStringValue)
+            Assert.Equal(8, pattern.GrilleBars.Count)
         Next
     End Sub
 

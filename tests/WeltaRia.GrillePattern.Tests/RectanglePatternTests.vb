@@ -202,7 +202,7 @@ Public Class RectanglePatternTests
 
     ''' <summary>A window of the one pane, with pattern n loaded through the class factory (and the pattern's other questions, "name=answer|other answers").</summary>
     Friend Shared Function LoadPattern(id As String, pane As Glass, ParamArray otherQuestions() As String) As AGrillePattern
-        Dim window As New Window With {.Width = pane.Width, .Height = pane.Height, .Dimensions = New DimensionList}
+        Dim window As New Window With {.Width = pane.Width, .Height = pane.Height, .Dimensions = New DimensionList, .ParentWindowset = New AWindowset}
         window.glass = New GlassList
         window.glass.Add(pane)
         Dim engine As New clsGrilleEngine

@@ -1,0 +1,69 @@
+using System;
+using System.IO;
+using System.Reflection;
+using WeltaRia;
+using Xunit;
+
+namespace ZALDETIA.CallOldParadigm.Tests
+{
+    /// <summary>A line's bill of materials through CallConfigurator, over the brand of <see cref="CallConfiguratorTests"/> with a bill of materials library.</summary>
+    public class GenerateBOMTests
+    {
+        [Fact]
+        public void TheBOMOfASavedLineListsThePartsOfTheBrandsBOMLibrary()
+        {
+            // The brand's PK classes load in a domain of their own, so that no other test's brand finds this library; the
+            // model stays loaded here, as the other tests compile their brand's classes against the assemblies loaded.
+            Assert.NotNull(typeof(AMullWindowGroup).Assembly);
+            AppDomain domain = AppDomain.CreateDomain("bom", null, AppDomain.CurrentDomain.SetupInformation);
+            try
+            {
+                domain.DoCallBack(ListsThePartsOfTheBrandsBOMLibrary);
+            }
+            finally
+            {
+                AppDomain.Unload(domain);
+            }
+        }
+
+        private static void ListsThePartsOfTheBrandsBOMLibrary()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            try
+            {
+                CallConfigurator callConfigurator = (CallConfigurator)Helper("ConfiguratorOverABrand").Invoke(null, new object[] { folder, pkRoot });
+                // The brand's PK library 240: each window's sash in its colour, the common's frame after the windows' assemblies.
+                Helper("CompilePK").Invoke(null, new object[] { Path.Combine(pkRoot, "PK101", "library", "PK240.dll"),
+                    "namespace WeltaRia.PKLibrary { public class BillOfMaterials : WeltaRia.AVSAPKLibrary { " +
+                    "public void CSAfterWindowBOMCalculated(WeltaRia.AWindow window) { TormeVex.MultilevelBom sash = new TormeVex.MultilevelBom(\"Sash\", 2); " +
+                    "sash.Parts.Add(new TormeVex.MultilevelBomPart(\"SASH-\" + window.QuestionGroups.FindQuestion(\"COLOR\").CurrentAnswer.BackendName, 2)); window.MultiLevelBOM.Add(sash); } " +
+                    "public void CSAfterCommonBOMCalculated(WeltaRia.AVSACommon common) { foreach (WeltaRia.AWindow window in common.Windows) common.MultiLevelBOM.AddRange(window.MultiLevelBOM); " +
+                    "TormeVex.MultilevelBom frame = new TormeVex.MultilevelBom(\"Frame\", 1); frame.Parts.Add(new TormeVex.MultilevelBomPart(\"FR-100\", 4)); common.MultiLevelBOM.Add(frame); } " +
+                    "public void CSAfterBOMCalculated() { } } }" });
+                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
+                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
+                Guid unit = parameters.LineItemMaster.LineItems[0].LineItemID;
+
+                // Asked twice, the bill is made anew each time.
+                callConfigurator.GenerateBOM(parameters.LineItemMaster);
+                Assert.Equal("<MultiLevelBOM><LineItem ID=\"" + unit + "\"><Unit ID=\"" + unit + "\">" +
+                             "<Assembly Name=\"Sash\" Value=\"2\"><Part ID=\"SASH-WHITE\" Value=\"2\" /></Assembly>" +
+                             "<Assembly Name=\"Frame\" Value=\"1\"><Part ID=\"FR-100\" Value=\"4\" /></Assembly></Unit></LineItem></MultiLevelBOM>",
+                             callConfigurator.GenerateBOM(parameters.LineItemMaster));
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
+            }
+        }
+
+        private static MethodInfo Helper(string name)
+        {
+            return typeof(CallConfiguratorTests).GetMethod(name, BindingFlags.NonPublic | BindingFlags.Static);
+        }
+    }
+}
