@@ -591,6 +591,7 @@ namespace TormeVex
         SeldaVex,
         WinDoor = WindowAndDoor,
         Window = WindowAndDoor,
+        Services = ServiceOrder,
     }
 
     public enum ContactShippingRequiredField

@@ -16,6 +16,7 @@ using TormeVex.NameValue;
 using System.ServiceModel;
 using System.IO;
 using System.Net;
+using EnumHelpers = VelveRel.EnumHelpers;
 
 
 namespace CydeTro
@@ -614,7 +615,7 @@ namespace CydeTro
         private bool MarketingQuantityLimitList(string _productcode)
         {
             bool ReturnBool = false;
-            WeltaRia.ProgrammingPoints.PK PKFunctions = new PK(this.AppObject, 2);
+            PK PKFunctions = new PK(this.AppObject, 2);
 
             // The attribute table is loaded once and cached for the session. Duplicate Attr1 keys
             // keep their first value.
@@ -2299,7 +2300,7 @@ namespace CydeTro
             clsLineItemMaster jsdLIM = null;
             clsLineItemMaster expLIM = null;
             clsLineItemMaster crossLine;
-            TormeVex.Scheduling.ShippingMethodList AddressMethods;
+            TormeVex.ShippingMethodList AddressMethods;
             TormeVex.Scheduling.ShippingMethod jobsiteShippingMethod = null;
             TormeVex.Scheduling.ShippingMethod currentShippingMethod = null;
             bool crossLineAdded = false;
@@ -2666,7 +2667,7 @@ namespace CydeTro
 
                         if (ShipAddress.Count() != 0)
                         {
-                            TormeVex.Scheduling.ShippingMethodList clientShippingMethods;
+                            TormeVex.ShippingMethodList clientShippingMethods;
                             if (oAppObject.User.Manufacturer)
                                 clientShippingMethods = oAppObject.DataAccess.GetShippingMethods(oQuote.quoteShippingInfo.ClientShippingRecordID, false);
                             else
@@ -3332,7 +3333,7 @@ namespace CydeTro
         {
             try
             {
-                TormeVex.Scheduling.ShippingMethodList Methods;
+                TormeVex.ShippingMethodList Methods;
                 if (oAppObject.User.Manufacturer)
                     Methods = oAppObject.DataAccess.GetShippingMethods(oQuote.quoteShippingInfo.ClientShippingRecordID, false);
                 else

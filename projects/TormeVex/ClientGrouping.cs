@@ -8,5 +8,6 @@ namespace TormeVex
         public Guid ClientGroupingID { get; set; }
         public string IntegrationID { get; set; }
         public string IntegrationID2 { get; set; }
+        public string GroupBackendName { get; set; }
     }
 }

@@ -46,6 +46,7 @@ namespace TormeVex
         public string BillAddress3 { get; set; }
         public string BillCity { get; set; }
         public string BillCounty { get; set; }
+        public string BillCountry { get; set; }
         public string BillState { get; set; }
         public string BillZip { get; set; }
         public string BillPhone { get; set; }

@@ -18,6 +18,7 @@ namespace TormeVex
         public Dictionary<int, string> TranslatedDescriptions { get; set; } = new Dictionary<int, string>();
 
         public Guid DiscountID { get; set; }
+        public string Description { get; set; }
 
     }
 }

@@ -120,6 +120,8 @@ namespace WeltaRia.ProgrammingPoints
         }
 
         public clsQuotation ChildQuote { get; set; }
+        /// <summary>The quote the service order is made from.</summary>
+        public clsQuotation ParentQuote { get; set; }
     }
 
     public class AfterQuoteHeaderFieldValueChangeParam : BaseQuoteProgrammingPointParams

@@ -41,5 +41,6 @@ namespace WeltaRia.WebCommon
         ServerCouldNotProccessRequest,
         KeyExchangeSuccess = Success,
         SUCCESSFUL = Success,
+        Succeeded = Success,
     }
 }

@@ -6,6 +6,8 @@ namespace TormeVex.Quotation
         Active,
         Canceled,
         Line,
-        None
+        None,
+        Cancelled = Canceled,
+        NotCanceled = Active
     }
 }

@@ -1,0 +1,143 @@
+using System;
+using System.Data.Common;
+using System.IO;
+using System.Xml;
+using TormeVex.Brands;
+using TormeVex.Quotation;
+using TormeVex.Security;
+using WeltaRia.ProgrammingPoints;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.LocalDataAccess;
+using ZALDETIA.User;
+
+namespace CydeTro.Tests
+{
+    /// <summary>
+    /// CydeTro's programming points as the client loads them (the assembly and class its
+    /// configuration names) and starts them, for a dealer user whose client is in the local database.
+    /// </summary>
+    public class ProgrammingPointsTests : IDisposable
+    {
+        readonly string m_sFolder = Path.Combine(Path.GetTempPath(), "cydetro" + Guid.NewGuid().ToString("N"));
+        readonly string m_sMilenixFile = Path.Combine(Path.GetTempPath(), "TEST_MilenixDataTemp.xml.enc");
+        readonly Guid m_gClient = Guid.NewGuid();
+        readonly string m_sStartFolder = Environment.CurrentDirectory;
+        readonly clsApplicationObject m_oAppObject;
+        readonly AProgrammingPoints m_oPoints;
+
+        public ProgrammingPointsTests()
+        {
+            Directory.CreateDirectory(m_sFolder);
+            File.WriteAllText(Path.Combine(m_sFolder, clsApplicationConfiguration.IPConfigFileName),
+                "<config><settings ApplicationName=\"Quotes TEST\" ProgrammingPointAssembly=\"CydeTro\" ProgrammingPointClass=\"CydeTro.ProgrammingPoints\" /></config>");
+            string sDatabase = Path.Combine(m_sFolder, "BrabeRen.db3");
+            clsDataAccess oLocal = new clsDataAccess(BrandDatabaseType.SqlLite, sDatabase, m_sFolder + Path.DirectorySeparatorChar, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
+            oLocal.GetDBConnection().Dispose();
+            using (DbConnection connection = oLocal.GetDBConnection())
+            using (DbCommand command = connection.CreateCommand())
+            {
+                command.CommandText = "INSERT INTO Clients (ClientID, ClientName) VALUES (@ClientID, 'Acme Windows')";
+                DbParameter parameter = command.CreateParameter();
+                parameter.ParameterName = "@ClientID";
+                parameter.Value = m_gClient;
+                command.Parameters.Add(parameter);
+                command.ExecuteNonQuery();
+            }
+            // The plug-in's settings, read from the current folder: a copy resets its PO number.
+            new Encryption().Encrypt("<CONFIGURATION><Applications><Application Key='ProgrammingPoints'><QuoteHeader><Reset><Field Name='PONumber' OnCopy='true' /></Reset></QuoteHeader></Application></Applications>"
+                + "<ConnectionSettings><ConnectionSetting Key='Test_Milenix' Server='localhost' Database='Milenix' /></ConnectionSettings>"
+                + "<Credentials><Credential Key='FENMERODatabaseAdmin' UserID='reader' Password='secret' /></Credentials></CONFIGURATION>", Path.Combine(m_sFolder, "MilenixSettings.config.enc"));
+            Environment.CurrentDirectory = m_sFolder;
+            File.Delete(m_sMilenixFile);
+            m_oAppObject = new clsApplicationObject { AppConfig = new clsApplicationConfiguration(m_sFolder), User = new clsUser { UserID = Guid.NewGuid() }, LocalDataAccess = oLocal };
+            m_oPoints = ProgrammingPointsHelper.CreateProgrammingPoints(m_oAppObject.AppConfig);
+            m_oPoints.AfterLaunchBraberen(new AfterLaunchBraberenInfo(m_oAppObject));
+        }
+
+        public void Dispose()
+        {
+            Environment.CurrentDirectory = m_sStartFolder;
+            File.Delete(m_sMilenixFile);
+            Directory.Delete(m_sFolder, true);
+        }
+
+        XmlDocument MilenixFile()
+        {
+            XmlDocument xDoc = new XmlDocument();
+            xDoc.LoadXml(new Encryption().Decrypt(m_sMilenixFile));
+            return xDoc;
+        }
+
+        clsQuotation Quote(params string[] series)
+        {
+            clsQuotation oQuote = new clsQuotation { QuotationID = Guid.NewGuid(), QuoteNumber = "Q-100", ClientID = m_gClient, Status = QuoteStatus.Open, QuoteHeader = new clsQuoteHeader() };
+            clsLineItemMaster oLine = new clsLineItemMaster();
+            foreach (string sSeries in series)
+                oLine.LineItems.Add(new clsLineItem { Series = sSeries, Category3 = string.Empty });
+            oQuote.LineItemMasters.Add(oLine);
+            return oQuote;
+        }
+
+        [Fact]
+        public void TheClientLoadsThemAndTheirStartWritesTheUsersMilenixFile()
+        {
+            Assert.IsType<ProgrammingPoints>(m_oPoints);
+            // A dealer of a test install is known to Milenix by its test membership.
+            Assert.Equal("wtstestmembership:" + m_oAppObject.User.UserID.ToString().ToLower(), MilenixFile().SelectSingleNode("/Data/User/ExtranetLoginName").InnerText);
+        }
+
+        [Fact]
+        public void AnOpenedQuoteIsListedInTheMilenixFileWithItsClientBranchAndSeries()
+        {
+            clsQuotation oQuote = Quote("Vivante", "Forgent Doors", "Vivante");
+            Assert.True(m_oPoints.BeforeQuoteOpen(oQuote, m_oAppObject));
+            Assert.True(m_oPoints.AfterQuoteOpen(oQuote, m_oAppObject));
+
+            XmlNode xQuote = MilenixFile().SelectSingleNode("/Data/Quotes/Quote[@QuoteNumber='Q-100']");
+            Assert.Equal("Acme Windows", xQuote.SelectSingleNode("QuoteAccountName").InnerText);
+            Assert.Equal("Bradedor", xQuote.SelectSingleNode("QuoteShippingBranchName").InnerText);
+            Assert.Equal(new[] { "Vivante", "Forgent Doors" }, Array.ConvertAll(new XmlNode[] { xQuote.SelectNodes("QuoteSeries/Series")[0], xQuote.SelectNodes("QuoteSeries/Series")[1] }, n => n.InnerText));
+
+            // Opened again, the quote keeps one entry.
+            m_oPoints.AfterQuoteOpen(oQuote, m_oAppObject);
+            Assert.Equal(1, MilenixFile().SelectNodes("/Data/Quotes/Quote").Count);
+        }
+
+        [Fact]
+        public void ACopyIsResetForMilenixAndLosesTheHeaderFieldsTheSettingsResetOnCopy()
+        {
+            const string sHeader = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><Configurable32 Name=\"Configurable32\" Value=\"03/02/2026 10:00:00\" /><Configurable25 Name=\"Configurable25\" Value=\"Rejected\" /></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>";
+            clsQuotation oCopy = Quote("Vivante");
+            oCopy.QuoteHeader.QuoteHeaderXML = sHeader;
+            oCopy.Custom2Tiny = 1;
+            oCopy.PONumber = "PO-7";
+            oCopy.LineItemMasters[0].LineItems[0].ShipDate = new DateTime(2026, 3, 9);
+
+            Assert.True(m_oPoints.AfterQuoteCopy(new AfterQuoteCopyOrAlternateInfo(m_oAppObject, Quote(), oCopy, false)));
+            Assert.Equal(0, oCopy.Custom2Tiny);
+            Assert.Equal(string.Empty, oCopy.PONumber);
+            Assert.Equal(DateTime.MinValue, oCopy.LineItemMasters[0].LineItems[0].ShipDate);
+            XmlDocument xHeader = new XmlDocument();
+            xHeader.LoadXml(oCopy.QuoteHeader.QuoteHeaderXML);
+            Assert.Equal("01/01/0001 00:00:00", xHeader.SelectSingleNode("//Configurable32/@Value").Value);
+            Assert.Equal(string.Empty, xHeader.SelectSingleNode("//Configurable25/@Value").Value);
+
+            // The settings reset the PO number on a copy only.
+            clsQuotation oAlternate = Quote("Vivante");
+            oAlternate.QuoteHeader.QuoteHeaderXML = sHeader;
+            oAlternate.PONumber = "PO-7";
+            Assert.True(m_oPoints.AfterCreateAlternate(new AfterQuoteCopyOrAlternateInfo(m_oAppObject, Quote(), oAlternate, false)));
+            Assert.Equal("PO-7", oAlternate.PONumber);
+        }
+
+        [Fact]
+        public void LinesOutOfDateOnlyForAHierarchyChangeAreIgnored()
+        {
+            clsQuotation oQuote = Quote();
+            Assert.False(m_oPoints.LineItemsOutOfDate(new LineItemsOutOfDateInfo(m_oAppObject, oQuote, LineItemsOutOfDateReason.HierarchyPost2005)));
+            Assert.True(m_oPoints.LineItemsOutOfDate(new LineItemsOutOfDateInfo(m_oAppObject, oQuote, LineItemsOutOfDateReason.BasePrice)));
+        }
+    }
+}
