@@ -2,6 +2,7 @@ using System;
 using System.Data.Common;
 using System.IO;
 using System.Xml;
+using TormeVex;
 using TormeVex.Brands;
 using TormeVex.Quotation;
 using TormeVex.Security;
@@ -51,7 +52,7 @@ namespace CydeTro.Tests
                 + "<Credentials><Credential Key='FENMERODatabaseAdmin' UserID='reader' Password='secret' /></Credentials></CONFIGURATION>", Path.Combine(m_sFolder, "MilenixSettings.config.enc"));
             Environment.CurrentDirectory = m_sFolder;
             File.Delete(m_sMilenixFile);
-            m_oAppObject = new clsApplicationObject { AppConfig = new clsApplicationConfiguration(m_sFolder), User = new clsUser { UserID = Guid.NewGuid() }, LocalDataAccess = oLocal };
+            m_oAppObject = new clsApplicationObject { AppConfig = new clsApplicationConfiguration(m_sFolder), User = new clsUser { UserID = Guid.NewGuid() }, LocalDataAccess = oLocal, DataAccess = oLocal };
             m_oPoints = ProgrammingPointsHelper.CreateProgrammingPoints(m_oAppObject.AppConfig);
             m_oPoints.AfterLaunchBraberen(new AfterLaunchBraberenInfo(m_oAppObject));
         }
@@ -130,6 +131,25 @@ namespace CydeTro.Tests
             oAlternate.PONumber = "PO-7";
             Assert.True(m_oPoints.AfterCreateAlternate(new AfterQuoteCopyOrAlternateInfo(m_oAppObject, Quote(), oAlternate, false)));
             Assert.Equal("PO-7", oAlternate.PONumber);
+        }
+
+        [Fact]
+        public void TheSaveWritesTheQuotesExtendedLeadTimeGroupsIntoItsHeader()
+        {
+            clsQuotation oQuote = Quote("Vivante");
+            oQuote.QuoteHeader.QuoteHeaderXML = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader /></QuoteHeaderData></QuoteHeaderXML>";
+            oQuote.quoteShippingInfo = new QuoteShippingInfo();
+            oQuote.LineItemMasters[0].Quantity = 2;
+            oQuote.LineItemMasters[0].UnitConfiguration = "<window><questiongroups><questiongroup><name Value='Unit' /><questions><question><displayname Value='Extended Leadtime Group' /><currentstringvalue Value='A,B' /></question></questions></questiongroup></questiongroups></window>";
+            clsLineItemMaster oService = new clsLineItemMaster { Quantity = 3, UnitConfiguration = "<window><questiongroups><questiongroup><name Value='Service Information' /><questions><question><displayname Value='Extended Leadtime Group' /><currentstringvalue Value='A' /></question></questions></questiongroup></questiongroups></window>" };
+            oQuote.LineItemMasters.Add(oService);
+            m_oPoints.BeforeQuoteOpen(oQuote, m_oAppObject);
+            m_oPoints.AfterQuoteOpen(oQuote, m_oAppObject);
+
+            Assert.True(m_oPoints.BeforeQuoteSaveEvent(new SaveQuoteInfo(m_oAppObject, oQuote, false)));
+            XmlDocument xHeader = new XmlDocument();
+            xHeader.LoadXml(oQuote.QuoteHeader.QuoteHeaderXML);
+            Assert.Equal("A=5|B=2", xHeader.SelectSingleNode("//Configurable28/@Value").Value);
         }
 
         [Fact]
