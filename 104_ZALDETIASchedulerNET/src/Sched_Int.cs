@@ -227,6 +227,9 @@ namespace ZALDETIA.SchedulerNET
         Open = 0,
         InTransit = 1,
         Arrived = 2,
+        // 013's weekly shipment editor names the two states a new shipment starts in.
+        NotStaged = NotInternal,
+        Incomplete = Open,
     }
 
     /// <summary>

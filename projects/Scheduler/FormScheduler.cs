@@ -77,6 +77,7 @@ namespace ZALDETIA.SchedulerNET
                 return control;
             });
             AddScreen("Shipping", "Drop ETA", () => { DropETAControl control = new DropETAControl(); control.Initialize(m_oAppObject, m_oDataAccess, Icon); return control; });
+            AddScreen("Shipping", "Weekly Shipment", () => { AddWeeklyShipmentControl control = new AddWeeklyShipmentControl(); control.Initialize(m_oDataAccess, m_oConfig, new WeeklyShipment(), m_oAppObject.User); return control; });
             AddScreen("Setup", "Rework Codes", () => { FormAddEditReworkCodes form = new FormAddEditReworkCodes(); form.Initialize(m_oDataAccess, ReworkCodeSelectEditControl.ReworkCodeEditMode.Edit); return form; });
             AddScreen("Setup", "Back Order Reasons", () => { FormAddEditBackOrderReasons form = new FormAddEditBackOrderReasons(); form.Initialize(m_oDataAccess, BackOrderReasonSelectEditControl.BackOrderReasonEditMode.Edit); return form; });
             AddScreen("Reports", "Status Report", () => new FormStatusReport(m_oDataAccess, m_oAppObject.User));

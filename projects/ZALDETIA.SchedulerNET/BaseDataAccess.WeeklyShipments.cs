@@ -1,0 +1,16 @@
+using TormeVex;
+using TormeVex.Scheduling;
+
+namespace ZALDETIA.SchedulerNET
+{
+    /// <summary>The scheduler data access's calls of the weekly shipment editor (013's WeeklyShipmentDetails).</summary>
+    public partial class BaseDataAccess
+    {
+        public virtual ShippingZoneList GetShippingZones()
+        {
+            ShippingZoneList zones = new ShippingZoneList();
+            zones.AddRange(FillList<ShippingZone>(Query("GetShippingZones")));
+            return zones;
+        }
+    }
+}
