@@ -346,7 +346,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                             {
                                 if (!m_EmptyShipment)
                                 {
-                                    List<Guid> workOrderGroupIDs = null;
+                                    List<int> workOrderGroupIDs = null;
                                     string idString = GetWorkOrderGroupsFromShipment(m_alShipments, out workOrderGroupIDs);
                                     m_oDataAccess.UpdatePackingSlipPrintedforWorkOrders(idString, "ManifestPrinted=1");
                                 }
@@ -355,7 +355,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                             {
                                 if (!m_EmptyShipment)
                                 {
-                                    List<Guid> workOrderGroupIDs = null;
+                                    List<int> workOrderGroupIDs = null;
                                     string idString = GetWorkOrderGroupsFromShipment(m_alShipments, out workOrderGroupIDs);
                                     m_oDataAccess.UpdatePackingSlipPrintedforWorkOrders(idString, "PackingSlipPrinted=1");
                                 }
@@ -391,7 +391,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         {
                             if (!m_EmptyShipment)
                             {
-                                List<Guid> workOrderGroupIDs = null;
+                                List<int> workOrderGroupIDs = null;
                                 string idString = GetWorkOrderGroupsFromShipment(m_alShipments, out workOrderGroupIDs);
                                 m_oDataAccess.UpdatePackingSlipPrintedforWorkOrders(idString, "ManifestPrinted=1");
                             }
@@ -400,7 +400,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         {
                             if (!m_EmptyShipment)
                             {
-                                List<Guid> workOrderGroupIDs = null;
+                                List<int> workOrderGroupIDs = null;
                                 string idString = GetWorkOrderGroupsFromShipment(m_alShipments, out workOrderGroupIDs);
                                 m_oDataAccess.UpdatePackingSlipPrintedforWorkOrders(idString, "PackingSlipPrinted=1");
                             }
@@ -440,7 +440,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             string destDirectoryName = typeof(AdvancedShippingControl).Assembly.Location;
             // The file goes next to the assembly holding AdvancedShippingControl under a new GUID
             // name, so each call gets its own file.
-            string xmlPath = destDirectoryName.Substring(0, destDirectoryName.LastIndexOf("\\")) + "\\" + Guid.NewGuid().ToString() + ".xml";
+            string xmlPath = destDirectoryName.Substring(0, destDirectoryName.LastIndexOf(Path.DirectorySeparatorChar)) + "\\" + Guid.NewGuid().ToString() + ".xml";
 
             using (new ViewPerformanceTimer("GetPathFile", "Finished generating report XML"))
             {
@@ -468,7 +468,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                             Paperwork paperwork = m_oPaperwork;
                             ShipmentList packingSlipShipments = new ShipmentList();
                             packingSlipShipments.Add(m_alShipmentsCloned[0]);
-                            paperwork.GeneratePackingSlip(packingSlipShipments, xmlPath, oIActiveReport.ViewID, ZALDETIA.DataAccess.Paperwork.PaperWorkLocation.Top, type);
+                            paperwork.GeneratePackingSlip(packingSlipShipments, xmlPath, oIActiveReport.ViewID, Paperwork.PaperWorkLocation.Top, type);
                             break;
                     }
 
@@ -501,14 +501,14 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             }
         }
 
-        private static string GetWorkOrderGroupsFromShipment(ShipmentList oShipmentList, out List<Guid> oWorkOrderGroupIDs)
+        private static string GetWorkOrderGroupsFromShipment(ShipmentList oShipmentList, out List<int> oWorkOrderGroupIDs)
         {
             // Builds a filter such as WorkOrderGroupID in('<id1>','<id2>'). Each ID is followed by
             // a comma, and the trim below swaps the last comma for the closing parenthesis. With
             // no groups that trim would remove the "(" instead. The out list holds the same IDs in
             // the same order.
             string idString = "WorkOrderGroupID in(";
-            oWorkOrderGroupIDs = new List<Guid>();
+            oWorkOrderGroupIDs = new List<int>();
 
             for (int idxShipment = 0; idxShipment < oShipmentList.Count; idxShipment++)
             {
@@ -554,7 +554,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             // groups.
             viewOrders.ViewItems.Clear();
 
-            List<Guid> orderGroups = new List<Guid>();
+            List<int> orderGroups = new List<int>();
             GetWorkOrderGroupsFromShipment(oShipmentList, out orderGroups);
             m_oDataAccess.GetOrdersForWorkOrderGroup(viewOrders, orderGroups, string.Empty, Type);
 
@@ -1344,7 +1344,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         private string CreateShipDateCommunicationXML(Guid QuoteID)
         {
             string destDirectoryName = typeof(AdvancedShippingControl).Assembly.Location;
-            string xmlPath = destDirectoryName.Substring(0, destDirectoryName.LastIndexOf("\\")) + "\\" +
+            string xmlPath = destDirectoryName.Substring(0, destDirectoryName.LastIndexOf(Path.DirectorySeparatorChar)) + "\\" +
                 Guid.NewGuid().ToString() + ".xml";
 
             XmlTextWriter myXmlTextWriter = new XmlTextWriter(xmlPath, null);

@@ -469,6 +469,8 @@ namespace ZALDETIA.SchedulerNET
         WorkOrderStatus = 34,
         SpecialOrderParts = 35,
         ShipDateChangedCommunication = 36,
+        // 013's shipping report selection names the ship date communication reports so.
+        ShipDateCommunication = ShipDateChangedCommunication,
         ManufacturingTabReport = 37,
         InventoryCountReport = 38,
         InventoryTransferRequestReport = 39,

@@ -323,6 +323,7 @@ namespace ZALDETIA.View
         QuoteHeader = 22,
         Trucks = 23,
         Text,
+        Checkbox,
     }
 
     /// <summary>

@@ -78,6 +78,17 @@ namespace ZALDETIA.SchedulerNET
             });
             AddScreen("Shipping", "Drop ETA", () => { DropETAControl control = new DropETAControl(); control.Initialize(m_oAppObject, m_oDataAccess, Icon); return control; });
             AddScreen("Shipping", "Weekly Shipment", () => { AddWeeklyShipmentControl control = new AddWeeklyShipmentControl(); control.Initialize(m_oDataAccess, m_oConfig, new WeeklyShipment(), m_oAppObject.User); return control; });
+            AddScreen("Shipping", "Shipping Reports", () =>
+            {
+                using (FormSelectShipments select = new FormSelectShipments(m_oDataAccess.GetShipments((ShipmentStatus[])Enum.GetValues(typeof(ShipmentStatus)))))
+                {
+                    if (select.ShowDialog(this) != DialogResult.OK || select.SelectedShipments.Count == 0)
+                        return null;
+                    ShippingReportSelection form = new ShippingReportSelection();
+                    form.Initialize(select.SelectedShipments, m_oDataAccess, m_oAppObject.User);
+                    return form;
+                }
+            });
             AddScreen("Setup", "Rework Codes", () => { FormAddEditReworkCodes form = new FormAddEditReworkCodes(); form.Initialize(m_oDataAccess, ReworkCodeSelectEditControl.ReworkCodeEditMode.Edit); return form; });
             AddScreen("Setup", "Back Order Reasons", () => { FormAddEditBackOrderReasons form = new FormAddEditBackOrderReasons(); form.Initialize(m_oDataAccess, BackOrderReasonSelectEditControl.BackOrderReasonEditMode.Edit); return form; });
             AddScreen("Reports", "Status Report", () => new FormStatusReport(m_oDataAccess, m_oAppObject.User));

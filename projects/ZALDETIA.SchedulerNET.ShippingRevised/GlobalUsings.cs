@@ -2,3 +2,5 @@
 global using Truck = TormeVex.Scheduling.Truck;
 // 013's packing slip takes the search's status choice, which the scheduler holds with the invoice search (283).
 global using StatusSearch = ZALDETIA.SchedulerNET.Invoicing.StatusSearch;
+// 013's report selection and packing slip call 065's ReportingHelper without its namespace.
+global using ReportingHelper = ReportingShared.ReportingHelper;

@@ -30,6 +30,7 @@ namespace TormeVex.Scheduling
         Complete,
         None,
         UnScheduled,
-        Released
+        Released,
+        Arrived
     }
 }

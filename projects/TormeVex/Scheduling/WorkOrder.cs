@@ -60,7 +60,9 @@ namespace TormeVex.Scheduling
         public string Warehouse { get; set; } = string.Empty;
         public string ContainerCode { get; set; } = string.Empty;
         public double Quantity { get; set; }
-        public int WorkOrderQty { get; set; }
+        public double WorkOrderQty { get; set; }
+        /// <summary>The quantity loaded on the shipment, not yet shipped.</summary>
+        public double WorkOrderLoadedQty { get; set; }
         public double QuantityCompleted { get; set; }
         public double QuantityShipped { get; set; }
         public double QuantityBackOrdered { get; set; }
@@ -142,6 +144,8 @@ namespace TormeVex.Scheduling
         public string ShippingPhone { get; set; } = string.Empty;
         public string ShippingFax { get; set; } = string.Empty;
         public string ShippingIntegrationID { get; set; } = string.Empty;
+        public string ClientIntegrationID { get; set; } = string.Empty;
+        public int ShipmentNumber { get; set; }
         public string ShippingBranch { get; set; } = string.Empty;
         public string ShippingMethod { get; set; } = string.Empty;
         public string ShippingZone { get; set; } = string.Empty;

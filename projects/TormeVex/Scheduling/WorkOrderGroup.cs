@@ -21,6 +21,10 @@ namespace TormeVex.Scheduling
         public double Quantity { get; set; }
         public double QuantityLoaded { get; set; }
         public double QuantityManufactured { get; set; }
+        public double ShippedQuantity { get; set; }
+        public string WorkOrderGroupNumber { get; set; } = string.Empty;
+        public bool ManifestPrinted { get; set; }
+        public bool PackingSlipPrinted { get; set; }
         public int SkippedDeliveryBackOrderReasonID { get; set; }
         public string SkippedDeliveryComment { get; set; } = string.Empty;
 

@@ -15,6 +15,12 @@ namespace ZALDETIA.View
             this.Message = Message;
         }
 
+        /// <summary>As the first, for a block that fills the view handed in (013's packing slip hands it before it is made).</summary>
+        public ViewPerformanceTimer(string MethodName, string Message, IView View)
+            : this(MethodName, Message)
+        {
+        }
+
         /// <summary>As above, for a block that works on the view; the message counts its items, and names the details when there are any.</summary>
         public ViewPerformanceTimer(string MethodName, string Message, IView View, object Details)
             : this(MethodName, Message + " (" + View.ViewItems.Count + " items" + (Details == null ? string.Empty : ", " + Details) + ")")

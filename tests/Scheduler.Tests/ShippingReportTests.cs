@@ -1,0 +1,86 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using TormeVex.Scheduling;
+using Xunit;
+using ZALDETIA.SchedulerNET.ShippingRevised;
+using ZALDETIA.View;
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    /// <summary>The shipping report selection's calls.</summary>
+    public partial class ScreenData
+    {
+        public WorkOrderList GroupOrders = new WorkOrderList();
+
+        public override ArrayList GetAllScheduleDefaultActiveReports(ZALDETIA.User.clsUser User, SchedulerActiveReportTypes Type)
+        {
+            return new ArrayList();
+        }
+
+        public override void GetOrdersForWorkOrderGroup(IView View, List<int> WorkOrderGroupIDs, string Filter, int Type)
+        {
+            Writes.Add("orders of groups " + string.Join(",", WorkOrderGroupIDs));
+            View.ViewItems.Clear();
+            foreach (WorkOrder order in GroupOrders)
+                View.ViewItems.Add(new ViewItem { Tag = new WorkOrderViewTag { WorkOrder = order } });
+        }
+
+        public override double GetNumberOfBackOrdersForLineItemOnShipment(int ShipmentID, Guid LineItemID)
+        {
+            return 0;
+        }
+
+        public override void UpdatePackingSlipPrintedforWorkOrders(string WorkOrderGroups, string Printed)
+        {
+            Writes.Add(Printed + " where " + WorkOrderGroups);
+        }
+    }
+
+    /// <summary>Shipping's report selection (013's ShippingReportSelection) and its packing slip (013's Paperwork).</summary>
+    public partial class ScreenTests
+    {
+        [Fact]
+        public void TheShippingReportsOfAShortLoadedShipmentIncludeTheExceptionReportAndItsPackingSlipWritesTheGroupsLineItemOnceUnderTheGroupsNumberAndQuantity()
+        {
+            m_oData.GroupOrders.Add(new WorkOrder { WorkOrderNumber = "5001 1of2", WorkOrderGroupID = 4, ShipName = "Harbor Homes", Quantity = 1, QuoteHeader = "<header />" });
+            m_oData.GroupOrders.Add(new WorkOrder { WorkOrderNumber = "5001 2of2", WorkOrderGroupID = 4, ShipName = "Harbor Homes", Quantity = 1, QuoteHeader = "<header />" });
+            m_oData.ScheduleReports.Add(new SchedulerActiveReport { Name = "Packing Slip", ReportType = SchedulerActiveReportTypes.PackingSlip,
+                Definition = "<Report><Section Type=\"Detail\"><TextBox DataField=\"WorkOrderNumber\" /></Section></Report>", RecordSetPattern = "/PackingSlips/PackingSlip/Customers/Customer/WorkOrders/WorkOrder" });
+            Form selection = null;
+            MessageBoxCloser.Answer(() => selection = (Form)m_oWindow.OpenScreen("Shipping/Shipping Reports"), dialog =>
+            {
+                CheckedListBox shipments = Find<CheckedListBox>(dialog, "clbShipments");
+                ((Shipment)shipments.Items[0]).WorkOrderGroups.Add(new WorkOrderGroup { ID = 4, WorkOrderGroupNumber = "5001", Quantity = 2, QuantityLoaded = 1 });
+                shipments.SetItemChecked(0, true);
+                return DialogResult.OK;
+            });
+
+            Assert.EndsWith(" 12 - North route", selection.Text);
+            TabControl tabs = Find<TabControl>(selection, "tcReports");
+            Assert.Equal(new[] { "tpShippingManifest", "tpPackingSlip", "tpExceptionReport" }, tabs.TabPages.Cast<TabPage>().Select(t => t.Name));
+            tabs.SelectedIndex = 1;
+            ListView packingSlips = Find<ListView>(Find<ShippingReportTypeSelector>(selection, "packingSlipReportSelector"), "lstShipping");
+            packingSlips.Items[0].Checked = true;
+            string data = null;
+            MessageBoxCloser.Answer(() => Find<Button>(selection, "btnViewReport").PerformClick(), dialog =>
+            {
+                if (dialog is ReportViewer)
+                {
+                    data = File.ReadAllText(((SchedulerActiveReport)m_oData.ScheduleReports[0]).DataSourceFileName);
+                    File.Delete(((SchedulerActiveReport)m_oData.ScheduleReports[0]).DataSourceFileName);
+                }
+                return DialogResult.OK;
+            });
+            selection.Dispose();
+
+            Assert.Equal(new[] { "orders of groups 4" }, m_oData.Writes);
+            Assert.Single(data.Split(new[] { "<WorkOrder>" }, StringSplitOptions.None).Skip(1));
+            Assert.Contains("<WorkOrderNumber>5001</WorkOrderNumber>", data);
+            Assert.Contains("<ShipQuantity>2</ShipQuantity>", data);
+        }
+    }
+}
