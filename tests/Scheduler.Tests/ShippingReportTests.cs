@@ -82,5 +82,22 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Contains("<WorkOrderNumber>5001</WorkOrderNumber>", data);
             Assert.Contains("<ShipQuantity>2</ShipQuantity>", data);
         }
+
+        [Fact]
+        public void TheShippingReportsRefuseToViewWhenNoReportIsChecked()
+        {
+            Form selection = null;
+            MessageBoxCloser.Answer(() => selection = (Form)m_oWindow.OpenScreen("Shipping/Shipping Reports"), dialog =>
+            {
+                Find<CheckedListBox>(dialog, "clbShipments").SetItemChecked(0, true);
+                return DialogResult.OK;
+            });
+
+            string said = MessageBoxCloser.Run(() => Find<Button>(selection, "btnViewReport").PerformClick());
+            selection.Dispose();
+
+            Assert.Equal("No reports were selected to be viewed.", said);
+            Assert.Empty(m_oData.Writes);
+        }
     }
 }

@@ -49,5 +49,20 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal("T-48", shipment.TruckObj.Name);
             Assert.Equal(42000, shipment.TrailerCapacity);
         }
+
+        [Fact]
+        public void TheWeeklyShipmentIsNotSavedWhileAnExistingTrailerIsChosenButNonePicked()
+        {
+            Control screen = m_oWindow.OpenScreen("Shipping/Weekly Shipment");
+            Find<ComboBox>(screen, "cbxSelectTrailer").SelectedIndex = 1;
+
+            bool saved = true;
+            string said = MessageBoxCloser.Run(() => saved = ((AddWeeklyShipmentControl)screen).SaveInput());
+
+            Assert.False(saved);
+            Assert.Equal("Please select an exisiting truck to continue...", said);
+            WeeklyShipment shipment = (WeeklyShipment)typeof(AddWeeklyShipmentControl).GetField("m_oWeeklyShipment", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(screen);
+            Assert.Null(shipment.TruckObj);
+        }
     }
 }
