@@ -227,6 +227,9 @@ namespace ZALDETIA.SchedulerNET
         Open = 0,
         InTransit = 1,
         Arrived = 2,
+        // 013's weekly shipment editor names the two states a new shipment starts in.
+        NotStaged = NotInternal,
+        Incomplete = Open,
     }
 
     /// <summary>
@@ -466,6 +469,8 @@ namespace ZALDETIA.SchedulerNET
         WorkOrderStatus = 34,
         SpecialOrderParts = 35,
         ShipDateChangedCommunication = 36,
+        // 013's shipping report selection names the ship date communication reports so.
+        ShipDateCommunication = ShipDateChangedCommunication,
         ManufacturingTabReport = 37,
         InventoryCountReport = 38,
         InventoryTransferRequestReport = 39,
