@@ -606,7 +606,7 @@ namespace WeltaRiaEditor
         private void switchParametricToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void toolStripMenuItemClientGroupings_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void toolStripMenuItemImportMapping_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void tsbtnAddWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsbtnAddWindow_Click(object sender, EventArgs e) { ShowScreen(() => new frmWindow(null, AppObject)); }
         private void tsbtnAddWindowSet_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsbtnCopyWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsbtnCopyWindowSets_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
@@ -616,7 +616,11 @@ namespace WeltaRiaEditor
                 DeleteAfterQuestion(string.Format(Strings.ConfirmDeleteWindow, window), () => AppObject.DataAccess.DeleteWindow(window.WindowID));
         }
         private void tsbtnDeleteWindowset_Click(object sender, EventArgs e) { DeleteSelectedWindowSet(); }
-        private void tsbtnEditWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsbtnEditWindow_Click(object sender, EventArgs e)
+        {
+            if (lstWindows.SelectedItem is Window window)
+                ShowScreen(() => new frmWindow(window, AppObject));
+        }
         private void tsbtnEditWindowset_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsmnuMeasurementType_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsmnuSetupConformanceRules_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }

@@ -208,6 +208,22 @@ namespace WeltaRiaEditor.Program.Tests
         }
 
         [Fact]
+        public void AddAndEditWindowOpenTheWindowEditorWhichReadsTheWrapIDsFromTheCatalog()
+        {
+            FormMain form = OpenInMemory(EditorMemory.Editor());
+            ((ListBox)form.Controls.Find("lstWindows", true)[0]).DataSource = new List<Window> { new Window { WindowID = 5, stext = "Picture" } };
+            ToolStrip windows = (ToolStrip)form.Controls.Find("tsWindows", true)[0];
+            foreach (string button in new[] { "tsbtnAddWindow", "tsbtnEditWindow" })
+            {
+                // frmWindow reads the wrap IDs over the brand's catalog connection as it opens; no server listens here.
+                List<string> said = MessageBoxCloser.Answer(() => windows.Items[button].PerformClick(), f => DialogResult.OK);
+                Assert.Contains("error: 40", said.Single());
+            }
+            EditorField.SetValue(form, null);
+            form.Close();
+        }
+
+        [Fact]
         public void DoneClosesTheEditor()
         {
             FormMain form = Open(out _);

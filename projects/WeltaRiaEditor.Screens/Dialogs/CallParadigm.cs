@@ -1,0 +1,40 @@
+using System;
+using System.Collections;
+using System.Drawing;
+using WeltaRia;
+
+namespace WeltaRiaEditor
+{
+    /// <summary>
+    /// Starts the configurator for the editor's window standards, as 239's frmWindowStandards calls
+    /// it: 172's `WindowAndDoorConfigurator` over the catalog (remote, debug mode, the editor's user,
+    /// brand, client folder and icon), whose `NewWindowStandard`/`EditWindowStandard` show the product
+    /// selection and drawing and save the standard. In no part; written from its callers.
+    /// </summary>
+    public class CallParadigm
+    {
+        private readonly WindowAndDoorConfigurator m_oConfigurator = new WindowAndDoorConfigurator();
+
+        public CallParadigm(EditorAppObject appObject, Icon icon)
+        {
+            m_oConfigurator.RemoteMode = true;
+            m_oConfigurator.DebugMode = true;
+            m_oConfigurator.AppIcon = icon;
+            m_oConfigurator.UserObj = appObject.User?.GetSerialization();
+            m_oConfigurator.CurrentBrandID = appObject.CurrentBrand?.BrandID ?? 0;
+            m_oConfigurator.OperatingPath = appObject.ApplicationPath;
+            m_oConfigurator.PKPath = appObject.ApplicationPath;
+            m_oConfigurator.Initialize(null);
+        }
+
+        public bool NewWindowStandard(int WID, int? Series, int? ProductType, int? Shape, int? BaseProductType, int? ProductConfig, ref Guid StandardID, ArrayList AllowedGuids, Guid GroupID)
+        {
+            return m_oConfigurator.NewWindowStandard(WID, Series, ProductType, Shape, BaseProductType, ProductConfig, ref StandardID, AllowedGuids, GroupID);
+        }
+
+        public bool EditWindowStandard(int WID, int? Series, int? ProductType, int? Shape, int? BaseProductType, int? ProductConfig, Guid StandardID, ArrayList AllowedGuids, string Name, Guid GroupID)
+        {
+            return m_oConfigurator.EditWindowStandard(WID, Series, ProductType, Shape, BaseProductType, ProductConfig, StandardID, AllowedGuids, Name, GroupID);
+        }
+    }
+}
