@@ -520,6 +520,8 @@ namespace WeltaRiaEditor
         {
             if (sender == mnuNFRCConfiguration)
                 ShowScreen(() => new FormNFRCConfiguration(Icon, AppObject, AppObject.DataAccess.UseDynamicNFRCRatings(out _)));
+            else if (sender == manageNFRCDataToolStripMenuItem)
+                ShowScreen(() => new frmNFRCRatings(AppObject, AppObject.DataAccess.UseDynamicNFRCRatings(out _)));
             else
                 ScreenNotAvailable(sender);
         }

@@ -31,6 +31,7 @@ namespace TenTec.Windows.iGridLib
         /// sort type None is skipped, ByAuxValue ones sort by the cells' aux values.</summary>
         public void Sort()
         {
+            OnBeforeContentsSorted();
             IEnumerable<DataGridViewRow> rows = DataRows();
             IOrderedEnumerable<DataGridViewRow> sorted = rows.OrderBy(r => 0);
             for (int i = 0; i < SortObject.Count; i++)

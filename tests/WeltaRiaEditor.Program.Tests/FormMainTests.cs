@@ -224,6 +224,35 @@ namespace WeltaRiaEditor.Program.Tests
         }
 
         [Fact]
+        public void ManageNFRCDataShowsTheProductLinesRatingsAndDeletesTheTickedOnesThroughTheDataAccess()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            var ratings = new System.Data.DataTable();
+            ratings.Columns.Add("X", typeof(bool));
+            ratings.Columns.Add("NFRCID", typeof(string));
+            foreach (string id in new[] { "A-1", "A-2", "A-3" })
+                ratings.Rows.Add(false, id);
+            dataAccess.Answers["GetAllCPDValues"] = new List<string> { "Line A" };
+            dataAccess.Answers["GetNFRCRatingsForProductLine"] = ratings;
+            FormMain form = OpenInMemory(EditorMemory.Editor(dataAccess));
+            int shown = 0;
+            MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == "manageNFRCDataToolStripMenuItem").PerformClick(), f =>
+            {
+                shown = ((TenTec.Windows.iGridLib.iGrid)f.Controls.Find("igNFRCRatings", true)[0]).Rows.Count;
+                ((Button)f.Controls.Find("btnSelectAllRatings", true)[0]).PerformClick();
+                ((Button)f.Controls.Find("btnDelete", true)[0]).PerformClick();
+                return DialogResult.Cancel;
+            });
+            Assert.Equal(3, shown);
+            Assert.Equal("Line A", dataAccess.Calls.First(c => c.MethodName == "GetNFRCRatingsForProductLine").Args[0]);
+            var delete = dataAccess.Calls.Single(c => c.MethodName == "DeleteOrUndeleteNFRCRecords");
+            Assert.True((bool)delete.Args[3]);
+            Assert.Equal(3, ((System.Data.DataTable)delete.Args[0]).Select("X=true").Length);
+            EditorField.SetValue(form, null);
+            form.Close();
+        }
+
+        [Fact]
         public void DoneClosesTheEditor()
         {
             FormMain form = Open(out _);
