@@ -14,6 +14,10 @@ namespace TormeVex
 
 		public string Caption { get; set; }
 		public string Text { get; set; }
+		/// <summary>The box's window icon.</summary>
+		public Icon FormIcon { get; set; }
+		/// <summary>The kind of message; the box shows no icon of its own for it.</summary>
+		public StandardMessageBoxIcons Icon { get; set; }
 
 		public void AddButton(FENMEROMessageBoxButton Button)
 		{
@@ -26,6 +30,7 @@ namespace TormeVex
 			using (Form box = new Form())
 			{
 				box.Text = Caption;
+				if (FormIcon != null) box.Icon = FormIcon;
 				box.FormBorderStyle = FormBorderStyle.FixedDialog;
 				box.StartPosition = FormStartPosition.CenterScreen;
 				box.MinimizeBox = box.MaximizeBox = false;

@@ -528,7 +528,7 @@ namespace WeltaRiaEditor
         private void mnuPKBrandToPartsMapping_Click(object sender, EventArgs e) { ShowScreen(() => new PartBrandMappingForm(AppObject)); }
         private void mnuPreferences_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuPreferencesXml_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuPricingProfilesManagement_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuPricingProfilesManagement_Click(object sender, EventArgs e) { ShowScreen(() => new FormPricingProfileManagement(AppObject)); }
         private void mnuRunConformanceRules_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuSettingsAlternateDescriptions_Click(object sender, EventArgs e)
         {

@@ -34,6 +34,8 @@ namespace TormeVex.NameValue
         PriceMods,
         ProductCategory,
         ProductSeries,
+        ProfileCategory,
+        ProfileSeries,
         }
     }
 }

@@ -60,5 +60,21 @@ namespace WeltaRiaEditor
         internal static string MakeASelectionOrCancel { get { return Get("MakeASelectionOrCancel"); } }
         internal static string SelectionRequired { get { return Get("SelectionRequired"); } }
         internal static string SingleWindowset { get { return Get("SingleWindowset"); } }
+        internal static string PriceMod { get { return Get("PriceMod"); } }
+        internal static string ProfileCategory { get { return Get("ProfileCategory"); } }
+        internal static string ProfileSeries { get { return Get("ProfileSeries"); } }
+        internal static string Template { get { return Get("Template"); } }
+        internal static string Cancel { get { return Get("Cancel"); } }
+        internal static string Remove { get { return Get("Remove"); } }
+        internal static string Update { get { return Get("Update"); } }
+        internal static string YouMustSelectAtLeastOneItem { get { return Get("YouMustSelectAtLeastOneItem"); } }
+        internal static string DeleteProfileCategoryConfirm { get { return Get("DeleteProfileCategoryConfirm"); } }
+        internal static string DeleteProfileSeriesConfirm { get { return Get("DeleteProfileSeriesConfirm"); } }
+        internal static string BackendNameAltered { get { return Get("BackendNameAltered"); } }
+        internal static string DoYouWantToRemoveLinks { get { return Get("DoYouWantToRemoveLinks"); } }
+        internal static string ApplicationName { get { return Get("ApplicationName"); } }
+        internal static string VersionMismatchMessageWithBothVersions { get { return Get("VersionMismatchMessageWithBothVersions"); } }
+        internal static string VersionMismatchMessageWithoutCatalogVersion { get { return Get("VersionMismatchMessageWithoutCatalogVersion"); } }
+        internal static string NoneOfTheBrandVersionsMatchesThePKToolsVersion { get { return Get("NoneOfTheBrandVersionsMatchesThePKToolsVersion"); } }
     }
 }
