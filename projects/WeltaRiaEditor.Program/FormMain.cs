@@ -364,6 +364,21 @@ namespace WeltaRiaEditor
             });
         }
 
+        /// <summary>The window set editor over a window set (-1: a new one); once it saves, the lists are read again.</summary>
+        private void ShowWindowSetEditor(int windowSetID)
+        {
+            try
+            {
+                using (FormWindowSet editor = new FormWindowSet(windowSetID, AppObject))
+                    if (editor.ShowDialog(this) == DialogResult.OK)
+                        LoadWindowSets();
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(this, ex.Message, Strings.ApplicationName);
+            }
+        }
+
         private void DeleteSelectedWindowSet()
         {
             if (lstWindowSets.SelectedItem is WindowSet windowSet)
@@ -609,7 +624,7 @@ namespace WeltaRiaEditor
         private void toolStripMenuItemClientGroupings_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void toolStripMenuItemImportMapping_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsbtnAddWindow_Click(object sender, EventArgs e) { ShowScreen(() => new frmWindow(null, AppObject)); }
-        private void tsbtnAddWindowSet_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsbtnAddWindowSet_Click(object sender, EventArgs e) { ShowWindowSetEditor(-1); }
         private void tsbtnCopyWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsbtnCopyWindowSets_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsbtnDeleteWindow_Click(object sender, EventArgs e)
@@ -623,7 +638,11 @@ namespace WeltaRiaEditor
             if (lstWindows.SelectedItem is Window window)
                 ShowScreen(() => new frmWindow(window, AppObject));
         }
-        private void tsbtnEditWindowset_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsbtnEditWindowset_Click(object sender, EventArgs e)
+        {
+            if (lstWindowSets.SelectedItem is WindowSet windowSet)
+                ShowWindowSetEditor(windowSet.WindowSetID);
+        }
         private void tsmnuMeasurementType_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsmnuSetupConformanceRules_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
     }

@@ -210,6 +210,33 @@ namespace WeltaRiaEditor.Program.Tests
         }
 
         [Fact]
+        public void EditWindowSetSavesTheSelectedSetThroughTheDataAccessAndListsTheSetsAgain()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            var casement = new FullWindowSet { ID = 7, FullName = "Casement" };
+            dataAccess.Answers["GetFullWindowSet"] = casement;
+            FormMain form = OpenInMemory(EditorMemory.Editor(dataAccess));
+            ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
+            ToolStrip windowSets = (ToolStrip)form.Controls.Find("tsWindowSets", true)[0];
+            // Add opens a new window set, which Cancel leaves unsaved.
+            MessageBoxCloser.Answer(() => windowSets.Items["tsbtnAddWindowSet"].PerformClick(), f => DialogResult.Cancel);
+            Assert.DoesNotContain(dataAccess.Calls, c => c.MethodName == "SaveFullWindowSet");
+            int listed = dataAccess.Calls.Count(c => c.MethodName == "GetAllWindowSets");
+            MessageBoxCloser.Answer(() => windowSets.Items["tsbtnEditWindowSet"].PerformClick(), f =>
+            {
+                Assert.Same(casement, ((PropertyGrid)f.Controls[0]).SelectedObject);
+                casement.FullName = "Casement Deluxe";
+                ((Button)f.Controls.Find("butSave", true)[0]).PerformClick();
+                return DialogResult.OK;
+            });
+            Assert.Equal(7, dataAccess.Calls.Single(c => c.MethodName == "GetFullWindowSet").Args[0]);
+            Assert.Equal("Casement Deluxe", ((FullWindowSet)dataAccess.Calls.Single(c => c.MethodName == "SaveFullWindowSet").Args[0]).FullName);
+            Assert.Equal(listed + 1, dataAccess.Calls.Count(c => c.MethodName == "GetAllWindowSets"));
+            EditorField.SetValue(form, null);
+            form.Close();
+        }
+
+        [Fact]
         public void AddAndEditWindowOpenTheWindowEditorWhichReadsTheWrapIDsFromTheCatalog()
         {
             FormMain form = OpenInMemory(EditorMemory.Editor());
