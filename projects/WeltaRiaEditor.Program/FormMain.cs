@@ -364,6 +364,21 @@ namespace WeltaRiaEditor
             });
         }
 
+        /// <summary>The window set editor over a window set (-1: a new one); once it saves, the lists are read again.</summary>
+        private void ShowWindowSetEditor(int windowSetID)
+        {
+            try
+            {
+                using (FormWindowSet editor = new FormWindowSet(windowSetID, AppObject))
+                    if (editor.ShowDialog(this) == DialogResult.OK)
+                        LoadWindowSets();
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(this, ex.Message, Strings.ApplicationName);
+            }
+        }
+
         private void DeleteSelectedWindowSet()
         {
             if (lstWindowSets.SelectedItem is WindowSet windowSet)
@@ -520,13 +535,15 @@ namespace WeltaRiaEditor
         {
             if (sender == mnuNFRCConfiguration)
                 ShowScreen(() => new FormNFRCConfiguration(Icon, AppObject, AppObject.DataAccess.UseDynamicNFRCRatings(out _)));
+            else if (sender == manageNFRCDataToolStripMenuItem)
+                ShowScreen(() => new frmNFRCRatings(AppObject, AppObject.DataAccess.UseDynamicNFRCRatings(out _)));
             else
                 ScreenNotAvailable(sender);
         }
         private void mnuPKBrandToPartsMapping_Click(object sender, EventArgs e) { ShowScreen(() => new PartBrandMappingForm(AppObject)); }
         private void mnuPreferences_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuPreferencesXml_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuPricingProfilesManagement_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuPricingProfilesManagement_Click(object sender, EventArgs e) { ShowScreen(() => new FormPricingProfileManagement(AppObject)); }
         private void mnuRunConformanceRules_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuSettingsAlternateDescriptions_Click(object sender, EventArgs e)
         {
@@ -606,8 +623,8 @@ namespace WeltaRiaEditor
         private void switchParametricToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void toolStripMenuItemClientGroupings_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void toolStripMenuItemImportMapping_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void tsbtnAddWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void tsbtnAddWindowSet_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsbtnAddWindow_Click(object sender, EventArgs e) { ShowScreen(() => new frmWindow(null, AppObject)); }
+        private void tsbtnAddWindowSet_Click(object sender, EventArgs e) { ShowWindowSetEditor(-1); }
         private void tsbtnCopyWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsbtnCopyWindowSets_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsbtnDeleteWindow_Click(object sender, EventArgs e)
@@ -616,8 +633,16 @@ namespace WeltaRiaEditor
                 DeleteAfterQuestion(string.Format(Strings.ConfirmDeleteWindow, window), () => AppObject.DataAccess.DeleteWindow(window.WindowID));
         }
         private void tsbtnDeleteWindowset_Click(object sender, EventArgs e) { DeleteSelectedWindowSet(); }
-        private void tsbtnEditWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void tsbtnEditWindowset_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void tsbtnEditWindow_Click(object sender, EventArgs e)
+        {
+            if (lstWindows.SelectedItem is Window window)
+                ShowScreen(() => new frmWindow(window, AppObject));
+        }
+        private void tsbtnEditWindowset_Click(object sender, EventArgs e)
+        {
+            if (lstWindowSets.SelectedItem is WindowSet windowSet)
+                ShowWindowSetEditor(windowSet.WindowSetID);
+        }
         private void tsmnuMeasurementType_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsmnuSetupConformanceRules_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
     }

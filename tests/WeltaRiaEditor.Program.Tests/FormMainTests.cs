@@ -138,15 +138,17 @@ namespace WeltaRiaEditor.Program.Tests
         private static readonly FieldInfo EditorField = typeof(FormMain).GetField("m_oEditorAppObject", BindingFlags.NonPublic | BindingFlags.Instance);
 
         [Fact]
-        public void HandlersOfSixMenusAndTheGrilleNFRCAndChangeControlItemsOpenTheirScreensOverTheEditorsAppObject()
+        public void HandlersOfSixMenusAndTheGrilleNFRCChangeControlAndPricingProfileItemsOpenTheirScreensOverTheEditorsAppObject()
         {
             var dataAccess = new EditorMemory.MemoryDataAccess();
             EditorAppObject editor = EditorMemory.Editor(dataAccess);
             typeof(EditorAppObject).GetProperty("ChangeControl").SetValue(editor, new WeltaRiaEditor.TemplatesLogicCore.PKChangeControl(1, Guid.NewGuid(), "demo", editor.DataAccess));
+            editor.Brands = new TormeVex.Brands.BrandList { new TormeVex.Brands.Brand() };
+            editor.HFBrands = new TormeVex.Brands.BrandList();
             FormMain form = OpenInMemory(editor);
             ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
             var opened = new List<string>();
-            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "mnuChangeControlComments", "mnuViewChangesHistory" })
+            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "mnuChangeControlComments", "mnuViewChangesHistory", "mnuPricingProfilesManagement" })
                 MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f =>
                 {
                     opened.Add(f.GetType().Name);
@@ -158,7 +160,7 @@ namespace WeltaRiaEditor.Program.Tests
                     ((Button)f.Controls.Find("btnSave", true)[0]).PerformClick();
                     return DialogResult.OK;
                 });
-            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "FormChangeControlComments", "FormChangeControlViewHistory" }, opened);
+            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "FormChangeControlComments", "FormChangeControlViewHistory", "FormPricingProfileManagement" }, opened);
             Assert.Equal(new object[] { "P7", "Grille apps" }, dataAccess.Calls.Last(c => c.MethodName == "SaveChangeControlComment").Args.Skip(3).ToArray());
             // The in-memory app object has no preferences to save when FormMain closes.
             EditorField.SetValue(form, null);
@@ -203,6 +205,78 @@ namespace WeltaRiaEditor.Program.Tests
             });
             Assert.Equal(new[] { "Begin creating local database", "", NoCatalog }, log);
             Assert.False(File.Exists(Path.Combine(m_sApp, "ParadigmPlus.db3")));
+            EditorField.SetValue(form, null);
+            form.Close();
+        }
+
+        [Fact]
+        public void EditWindowSetSavesTheSelectedSetThroughTheDataAccessAndListsTheSetsAgain()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            var casement = new FullWindowSet { ID = 7, FullName = "Casement" };
+            dataAccess.Answers["GetFullWindowSet"] = casement;
+            FormMain form = OpenInMemory(EditorMemory.Editor(dataAccess));
+            ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
+            ToolStrip windowSets = (ToolStrip)form.Controls.Find("tsWindowSets", true)[0];
+            // Add opens a new window set, which Cancel leaves unsaved.
+            MessageBoxCloser.Answer(() => windowSets.Items["tsbtnAddWindowSet"].PerformClick(), f => DialogResult.Cancel);
+            Assert.DoesNotContain(dataAccess.Calls, c => c.MethodName == "SaveFullWindowSet");
+            int listed = dataAccess.Calls.Count(c => c.MethodName == "GetAllWindowSets");
+            MessageBoxCloser.Answer(() => windowSets.Items["tsbtnEditWindowSet"].PerformClick(), f =>
+            {
+                Assert.Same(casement, ((PropertyGrid)f.Controls[0]).SelectedObject);
+                casement.FullName = "Casement Deluxe";
+                ((Button)f.Controls.Find("butSave", true)[0]).PerformClick();
+                return DialogResult.OK;
+            });
+            Assert.Equal(7, dataAccess.Calls.Single(c => c.MethodName == "GetFullWindowSet").Args[0]);
+            Assert.Equal("Casement Deluxe", ((FullWindowSet)dataAccess.Calls.Single(c => c.MethodName == "SaveFullWindowSet").Args[0]).FullName);
+            Assert.Equal(listed + 1, dataAccess.Calls.Count(c => c.MethodName == "GetAllWindowSets"));
+            EditorField.SetValue(form, null);
+            form.Close();
+        }
+
+        [Fact]
+        public void AddAndEditWindowOpenTheWindowEditorWhichReadsTheWrapIDsFromTheCatalog()
+        {
+            FormMain form = OpenInMemory(EditorMemory.Editor());
+            ((ListBox)form.Controls.Find("lstWindows", true)[0]).DataSource = new List<Window> { new Window { WindowID = 5, stext = "Picture" } };
+            ToolStrip windows = (ToolStrip)form.Controls.Find("tsWindows", true)[0];
+            foreach (string button in new[] { "tsbtnAddWindow", "tsbtnEditWindow" })
+            {
+                // frmWindow reads the wrap IDs over the brand's catalog connection as it opens; no server listens here.
+                List<string> said = MessageBoxCloser.Answer(() => windows.Items[button].PerformClick(), f => DialogResult.OK);
+                Assert.Contains("error: 40", said.Single());
+            }
+            EditorField.SetValue(form, null);
+            form.Close();
+        }
+
+        [Fact]
+        public void ManageNFRCDataShowsTheProductLinesRatingsAndDeletesTheTickedOnesThroughTheDataAccess()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            var ratings = new System.Data.DataTable();
+            ratings.Columns.Add("X", typeof(bool));
+            ratings.Columns.Add("NFRCID", typeof(string));
+            foreach (string id in new[] { "A-1", "A-2", "A-3" })
+                ratings.Rows.Add(false, id);
+            dataAccess.Answers["GetAllCPDValues"] = new List<string> { "Line A" };
+            dataAccess.Answers["GetNFRCRatingsForProductLine"] = ratings;
+            FormMain form = OpenInMemory(EditorMemory.Editor(dataAccess));
+            int shown = 0;
+            MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == "manageNFRCDataToolStripMenuItem").PerformClick(), f =>
+            {
+                shown = ((TenTec.Windows.iGridLib.iGrid)f.Controls.Find("igNFRCRatings", true)[0]).Rows.Count;
+                ((Button)f.Controls.Find("btnSelectAllRatings", true)[0]).PerformClick();
+                ((Button)f.Controls.Find("btnDelete", true)[0]).PerformClick();
+                return DialogResult.Cancel;
+            });
+            Assert.Equal(3, shown);
+            Assert.Equal("Line A", dataAccess.Calls.First(c => c.MethodName == "GetNFRCRatingsForProductLine").Args[0]);
+            var delete = dataAccess.Calls.Single(c => c.MethodName == "DeleteOrUndeleteNFRCRecords");
+            Assert.True((bool)delete.Args[3]);
+            Assert.Equal(3, ((System.Data.DataTable)delete.Args[0]).Select("X=true").Length);
             EditorField.SetValue(form, null);
             form.Close();
         }
