@@ -1,0 +1,65 @@
+Imports WeltaRia
+Imports Xunit
+
+''' <summary>A grille pattern from the build, on a unit priced by the brand's pricing library (251), both loaded through the class factory.</summary>
+Public Class GrillePricingTests
+
+    Private Shared Function NewQuestion(ByVal name As String, ByVal answer As String) As Question
+        Return New Question With {.BackendName = name, .QuestionType = QuestionTypes.Standard_Question, .CurrentAnswer = New Answer With {.BackendName = answer}}
+    End Function
+
+    ''' <summary>A complete PDL unit of the pattern whose glass sub-unit holds the lite counts, as PK 235's ValidateNumberOfLites stores them.</summary>
+    Private Shared Function GlassOf(ByVal data As WeltaRia.Data.LocalDataAccess, ByVal gpi As Integer, ByVal ParamArray counts As String()) As Window
+        Dim unit As New Window With {.SeriesName = "Classic Series", .SubUnitName = "Unit", .DataAccess = data, .PropertyBag = New System.Collections.Hashtable}
+        Dim windowset As New Windowset With {.Name = "Casement", .DisplayName = "Casement"}
+        windowset.Windows.Add(unit)
+        DirectCast(unit, AWindow).ParentWindowset = windowset
+        ' The library's query cache holds the unit's product tree node (see WindowDimensionLogicTests).
+        Dim tree As New System.Data.DataTable
+        tree.Columns.Add("NAME")
+        tree.Columns.Add("PARENT", GetType(Integer))
+        tree.Rows.Add("Casement", 0)
+        unit.LibraryObject = New VSALibrary With {.PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+        unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit"})
+        unit.QuestionGroups("Unit").Questions.Add(NewQuestion("Unit Type", "Complete Unit"))
+        unit.Dimensions = New DimensionList From {New Dimension With {.BackendName = "Call Width", .CurrentAnswer = New Answer With {.BackendName = "3-0", .DisplayName = "3-0", .StringValue = "3-0"}},
+                                                  New Dimension With {.BackendName = "Call Height", .CurrentAnswer = New Answer With {.BackendName = "5-0", .DisplayName = "5-0", .StringValue = "5-0"}}}
+        unit.Grilleapp = New clsGrilleApp With {.GAI = 15}
+        unit.Grillepattern = DirectCast(ClassFactoryTests.NewFactory().GetObject("grillepattern", gpi.ToString(), "", 0), AGrillePattern)
+        ' The brand's grille pattern table gives the pattern its GPI as the data access loads it.
+        unit.Grillepattern.GPI = gpi
+        Dim glassUnit As New Window With {.SubUnitName = "Glass", .ParentWindow = unit}
+        unit.SubUnits.Add(glassUnit)
+        Dim pane As New Glass With {.GlassShape = WindowTypes.Rectangle}
+        For Each count In counts
+            pane.Questions.Add(New Question With {.BackendName = count.Split("="c)(0), .CurrentFloatValue = CSng(count.Split("="c)(1))})
+        Next
+        glassUnit.glass.Add(pane)
+        Return glassUnit
+    End Function
+
+    <Fact>
+    Public Sub ADiamondPatternsPDLPriceIsItsDiamondLitesAtTheDiamondAttributePrice()
+        Using database As New LocalDatabase(
+                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+                "INSERT INTO AttrPricing VALUES (417, 'Yes', '-', '-', 6.5, NULL)",
+                "INSERT INTO AttrPricing VALUES (223, 'Yes', '-', '-', 4, NULL)")
+            Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1016", "Pricing_JK_2021", 0), WeltaRia.PKLibrary.Pricing_JK_2021)
+            Dim data = database.Open()
+            DirectCast(pricing, AVSAObject).DataAccess = data
+            Dim found As Boolean
+
+            ' Pattern 25 (Diamond), 2 wide by 1 high: 4 polygon diamonds and 3 radius (edge) diamonds.
+            Dim glass = GlassOf(data, 25, "Number of Diamond Polygon Lites=4", "Number of Diamond Radius Lites=3")
+            Assert.Equal("WeltaRia.GrillePattern.GP25", DirectCast(glass.ParentWindow, Window).Grillepattern.GetType().FullName)
+            Assert.Equal(45.5F, pricing.CustomValue("ReturnPDLPrice", New VSACommon, glass, found))
+            Assert.True(found)
+
+            ' A colonial (1301) of the same glass prices its rectangle (A) lites instead, and no diamond.
+            glass = GlassOf(data, 1301, "Number of A Lites=6", "Number of Diamond Polygon Lites=4")
+            Assert.Equal(24.0F, pricing.CustomValue("ReturnPDLPrice", New VSACommon, glass, found))
+        End Using
+    End Sub
+
+End Class
