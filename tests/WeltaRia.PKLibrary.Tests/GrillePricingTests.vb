@@ -8,18 +8,22 @@ Public Class GrillePricingTests
         Return New Question With {.BackendName = name, .QuestionType = QuestionTypes.Standard_Question, .CurrentAnswer = New Answer With {.BackendName = answer}}
     End Function
 
-    ''' <summary>A complete PDL unit of the pattern whose glass sub-unit holds the lite counts, as PK 235's ValidateNumberOfLites stores them.</summary>
+    ''' <summary>A complete PDL unit of the pattern (in a book 8 quote), the glass sub-unit it returns answering the pattern's lite counts.</summary>
     Private Shared Function GlassOf(ByVal data As WeltaRia.Data.LocalDataAccess, ByVal gpi As Integer, ByVal ParamArray counts As String()) As Window
         Dim unit As New Window With {.SeriesName = "Classic Series", .SubUnitName = "Unit", .DataAccess = data, .PropertyBag = New System.Collections.Hashtable}
         Dim windowset As New Windowset With {.Name = "Casement", .DisplayName = "Casement"}
         windowset.Windows.Add(unit)
         DirectCast(unit, AWindow).ParentWindowset = windowset
+        Dim group As New WindowGroup
+        group.WindowSets.Add(windowset)
+        DirectCast(windowset, AWindowset).ParentWindowGroup = group
         ' The library's query cache holds the unit's product tree node (see WindowDimensionLogicTests).
         Dim tree As New System.Data.DataTable
         tree.Columns.Add("NAME")
         tree.Columns.Add("PARENT", GetType(Integer))
         tree.Rows.Add("Casement", 0)
-        unit.LibraryObject = New VSALibrary With {.PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+        unit.LibraryObject = New VSALibrary With {.DataAccess = data, .PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}},
+                                                  .Quote = New TormeVex.Quotation.clsQuotation With {.PriceBook = 8}}
         unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit"})
         unit.QuestionGroups("Unit").Questions.Add(NewQuestion("Unit Type", "Complete Unit"))
         unit.Dimensions = New DimensionList From {New Dimension With {.BackendName = "Call Width", .CurrentAnswer = New Answer With {.BackendName = "3-0", .DisplayName = "3-0", .StringValue = "3-0"}},
@@ -34,6 +38,7 @@ Public Class GrillePricingTests
         For Each count In counts
             pane.Questions.Add(New Question With {.BackendName = count.Split("="c)(0), .CurrentFloatValue = CSng(count.Split("="c)(1))})
         Next
+        pane.Questions.Add(New Question With {.BackendName = "Grille Division Type", .Visible = True, .CurrentAnswer = New Answer With {.BackendName = "Custom", .DisplayName = "Custom"}})
         glassUnit.glass.Add(pane)
         Return glassUnit
     End Function
@@ -50,10 +55,24 @@ Public Class GrillePricingTests
             DirectCast(pricing, AVSAObject).DataAccess = data
             Dim found As Boolean
 
-            ' Pattern 25 (Diamond), 2 wide by 1 high: 4 polygon diamonds and 3 radius (edge) diamonds.
-            Dim glass = GlassOf(data, 25, "Number of Diamond Polygon Lites=4", "Number of Diamond Radius Lites=3")
-            Assert.Equal("WeltaRia.GrillePattern.GP25", DirectCast(glass.ParentWindow, Window).Grillepattern.GetType().FullName)
-            Assert.Equal(45.5F, pricing.CustomValue("ReturnPDLPrice", New VSACommon, glass, found))
+            ' Pattern 25 (Diamond) of 7 lites: PK 235's pricing first counts them into the glass's diamond lites
+            ' (asking 246's lite counts of the pattern), as it does before its price book's rules.
+            Dim glass = GlassOf(data, 25, "Number of Lites=7", "Number of Rectangle Lites=0")
+            Dim unit = DirectCast(glass.ParentWindow, Window)
+            Assert.Equal("WeltaRia.GrillePattern.GP25", unit.Grillepattern.GetType().FullName)
+            Dim bookPricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "235", "Pricing", 0), NonCS_Pricing)
+            Dim library = unit.LibraryObject
+            DirectCast(bookPricing, AVSAObject).DataAccess = data
+            DirectCast(bookPricing, AVSAObject).LibraryObject = library
+            Dim common As New VSACommon With {.LibraryObject = library, .DataAccess = data}
+            common.Windows.Add(unit)
+            common.WindowSets.Add(unit.ParentWindowset)
+            bookPricing.Pricing(common)
+            Assert.Equal(0.0F, glass.glass(0).Questions("Number of Diamond Polygon Lites").CurrentFloatValue)
+            Assert.Equal(7.0F, glass.glass(0).Questions("Number of Diamond Radius Lites").CurrentFloatValue)
+
+            ' The brand's library prices the diamond lites, and only them, at attribute 417.
+            Assert.Equal(45.5F, pricing.CustomValue("ReturnPDLPrice", common, glass, found))
             Assert.True(found)
 
             ' A colonial (1301) of the same glass prices its rectangle (A) lites instead, and no diamond.
