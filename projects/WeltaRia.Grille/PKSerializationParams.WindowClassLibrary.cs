@@ -11,7 +11,7 @@ namespace WeltaRia.WebServicesCommon
     {
         public bool ForHashCode { get; set; }
         public bool ForStockUnitHashing { get; set; }
-        public ZensaVik StockUnitHashingMethod { get; set; } = ZensaVik.Off;
+        public ZensaVik StockUnitHashingMethod { get; set; } = ZensaVik.Full;
         public bool SkipMulls { get; set; }
         public bool ResolveADPStockUnitMatching { get; set; }
 
@@ -52,9 +52,13 @@ namespace WeltaRia.WebServicesCommon
         }
     }
 
-    /// <summary>How stock units are matched by hash: not at all, or by the shop's key.</summary>
+    /// <summary>
+    /// How stock units are matched by hash: by the full configuration (what a save writes: 172's configurator saves
+    /// with the default, and 087 reads its windowgroupings), not at all, or by the shop's key.
+    /// </summary>
     public enum ZensaVik
     {
+        Full,
         Off,
         Shop
     }

@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Xml;
 using TormeVex;
 using TormeVex.Preferences;
@@ -11,7 +12,7 @@ namespace WeltaRia
         /// <summary>
         /// Reads back what GetSerialization writes: the group's settings, mulls and dimensions, then
         /// each window set (the group's set of that ID, else the brand's of its WSID through the data
-        /// access, a plain one without) with its windows. Returns the
+        /// access, a plain one without) with its windows, then each mulled group's wrapping answers. Returns the
         /// load messages: an empty messages node when writeMessagesNode is set.
         /// </summary>
         public string LoadSerialization(XmlDocument oDoc, bool CheckPKUpdate, bool NewLineItemIDs, clsPreferencesList oPrefs, bool writeMessagesNode)
@@ -70,8 +71,36 @@ namespace WeltaRia
             if (NewLineItemIDs)
                 ID = Guid.NewGuid();
             CalcMullWindowGroups(false);
+            // The mulled groups as saved (windowgroupings, where the save wrote them): each one's ID and wrapping
+            // answers, on the group now made of the same windows.
+            if (root["windowgroupings"] != null)
+                mullWindowGroups.RemoveAll(g => !Items(root, "windowgroupings", "windowgrouping").Cast<XmlNode>().Any(node => g.Windows.Count > 0 && g.Windows[0].ID == FirstWindowID(node)));
+            foreach (XmlNode node in Items(root, "windowgroupings", "windowgrouping"))
+            {
+                AMullWindowGroup unit = mullWindowGroups.Find(g => g.Windows.Count > 0 && g.Windows[0].ID == FirstWindowID(node));
+                if (unit == null)
+                    continue;
+                unit.ID = Id(node, "id", unit.ID);
+                foreach (XmlNode groupNode in Items(node, "questiongroups", "questiongroup"))
+                {
+                    QuestionGroup group = unit.WrappingDLL?.QuestionGroups.Find(g => g.ID == Id(groupNode, "id", Guid.Empty));
+                    foreach (XmlNode questionNode in group == null ? new XmlDocument().ChildNodes : Items(groupNode, "questions", "question"))
+                    {
+                        Question question = group.Questions.Find(q => q.QuestionID == Id(questionNode, "id", Guid.Empty));
+                        if (question != null)
+                            ReadQuestion(questionNode, question, AnsweredBy.ABY_BOTH_STACK_W_FIRST);
+                    }
+                }
+            }
             WindowClassLibTraceHelper.EndDebugTrace(this);
             return writeMessagesNode ? "<messages />" : string.Empty;
+        }
+
+        /// <summary>The ID of a saved mulled group's first window.</summary>
+        private static Guid FirstWindowID(XmlNode grouping)
+        {
+            XmlNode first = Items(grouping, "windows", "window").Cast<XmlNode>().FirstOrDefault();
+            return first == null ? Guid.Empty : Id(first, "id", Guid.Empty);
         }
     }
 }

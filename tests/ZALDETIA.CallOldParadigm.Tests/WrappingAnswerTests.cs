@@ -1,0 +1,62 @@
+using System;
+using System.IO;
+using System.Reflection;
+using TormeVex;
+using TormeVex.NameValue;
+using Xunit;
+
+namespace ZALDETIA.CallOldParadigm.Tests
+{
+    public class WrappingAnswerTests
+    {
+        [Fact]
+        public void ASavedLinesWrappingAnswerReloadsWhenTheLineIsEdited()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            try
+            {
+                // The brand of CallConfiguratorTests, its unit's wrapping (WRAP1) asking the jamb depth.
+                CallConfigurator callConfigurator = (CallConfigurator)typeof(CallConfiguratorTests).GetMethod("ConfiguratorOverABrand", BindingFlags.NonPublic | BindingFlags.Static)
+                    .Invoke(null, new object[] { folder, pkRoot });
+                Guid group = Guid.NewGuid(), jambDepth = Guid.NewGuid(), standard = Guid.NewGuid(), wide = Guid.NewGuid();
+                using (var connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "PK101", "ParadigmPlus.db3")))
+                {
+                    connection.Open();
+                    foreach (string sql in new[] {
+                        "INSERT INTO WrappingQuestionGroups VALUES ('" + group + "', 'Casing-Jambs-Trim', 'Casing-Jambs-Trim', 1)",
+                        "DROP TABLE WrappingQuestions",
+                        "CREATE TABLE WrappingQuestions (QuestionID text, GroupID text, QuestionOrder int, CausesRedraw int, QuestionType int, uomConversion int, DisplayName text, Visible int, BackendName text)",
+                        "INSERT INTO WrappingQuestions VALUES ('" + jambDepth + "', '" + group + "', 1, 0, 0, 0, 'Jamb Depth', 1, 'Jamb Depth')",
+                        "INSERT INTO WrapToQuestions VALUES (1, '" + jambDepth + "', '4 9/16')",
+                        "CREATE TABLE WrappingAnswers (AnswerID text, Visible int, DisplayName text, StringValue text, FloatValue real, AnswerOrder int, BackendName text, HelpImage text, HelpDescription text)",
+                        "INSERT INTO WrappingAnswers VALUES ('" + standard + "', 1, '4 9/16', '4 9/16', 0, 1, '4 9/16', '', ''), ('" + wide + "', 1, '6 9/16', '6 9/16', 0, 2, '6 9/16', '', '')",
+                        "CREATE TABLE WrappingAnswersHoverData (AnswerID text, Text text)",
+                        "CREATE TABLE WrapQuestionsToAnswers (WrapID int, QuestionID text, AnswerID text)",
+                        "INSERT INTO WrapQuestionsToAnswers SELECT 1, '" + jambDepth + "', AnswerID FROM WrappingAnswers" })
+                        using (var command = new System.Data.SQLite.SQLiteCommand(sql, connection))
+                            command.ExecuteNonQuery();
+                }
+                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
+                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
+                TormeVex.Quotation.clsLineItemMaster line = parameters.LineItemMaster;
+                // The new line's unit is saved with its wrapping's default answer.
+                Assert.Contains("<currentanswerid Value=\"" + standard + "\" />", line.UnitConfiguration);
+
+                // The line as saved with the wide jamb, edited: read back, its window's colour changed, and saved again.
+                line.UnitConfiguration = line.UnitConfiguration.Replace(standard.ToString(), wide.ToString()).Replace("<answername Value=\"4 9/16\" />", "<answername Value=\"6 9/16\" />");
+                Assert.True(callConfigurator.SetPKData(ref line, new NameGuidValueList { new NameGuidValue(Guid.Empty, "COLOR", "BLACK") }));
+                Assert.Contains("<answername Value=\"Black\" />", line.UnitConfiguration);
+                Assert.Contains("<currentanswerid Value=\"" + wide + "\" />", line.UnitConfiguration);
+                Assert.DoesNotContain(standard.ToString(), line.UnitConfiguration);
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
+            }
+        }
+    }
+}
