@@ -81,8 +81,9 @@ namespace WeltaRia.ClientApplication
 
         /// <summary>
         /// A new, empty quote of the user: the new-quote form names it, the programming points'
-        /// save hooks run around its save to the local database, and it joins the project tree and
-        /// opens. Guid.Empty when the form is cancelled or the quote can't open.
+        /// AfterNewQuote runs, then their save hooks around its save to the local database (BeforeQuoteSave
+        /// first), and it joins the project tree and opens. Guid.Empty when the form is cancelled, a
+        /// hook refuses or the quote can't open.
         /// </summary>
         public Guid CreateNewQuote()
         {
@@ -95,6 +96,9 @@ namespace WeltaRia.ClientApplication
             if (!Current_RunNewQuoteWorkflow(string.Empty, AppObject.AppConfig.DefaultQuoteName, ref oNewQuote, null,
                 out dtFormStart, out dtFormEnd, out bUseLatestPK, out bUseExactComponentMasters, false))
                 return Guid.Empty;
+            if (!m_oProgrammingPoints.AfterNewQuote(new NewQuoteInfo(AppObject, oNewQuote))
+                || !m_oProgrammingPoints.BeforeQuoteSave(new BeforeQuoteSaveParameter(AppObject, oNewQuote)))
+                return Guid.Empty;
             SaveQuoteInfo oSaveQuoteInfo = new SaveQuoteInfo(AppObject, oNewQuote, false);
             m_oProgrammingPoints.BeforeQuoteSaveEvent(oSaveQuoteInfo);
             oSQO.SaveQuote(oNewQuote, true, true);
@@ -102,6 +106,7 @@ namespace WeltaRia.ClientApplication
             if (!Current_OpenQuote(oNewQuote.QuotationID, false, null, true, true, false, true, false, string.Empty, false))
                 return Guid.Empty;
             m_oProgrammingPoints.AfterQuoteSaveEvent(oSaveQuoteInfo);
+            m_oProgrammingPoints.AfterQuoteSave(oNewQuote, AppObject);
             return oNewQuote.QuotationID;
         }
 

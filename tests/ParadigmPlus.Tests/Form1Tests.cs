@@ -291,6 +291,81 @@ namespace ParadigmPlus.Tests
             InDialog<FormNewQuote>(() => gQuoteID = m_oForm.CreateNewQuote(), oDialog => { });
             Assert.Equal(Guid.Empty, gQuoteID);
         }
+        [Fact]
+        public void ANewQuoteRunsAfterNewQuoteThenTheSaveHooksAndIsNotMadeWhenBeforeQuoteSaveRefuses()
+        {
+            long lQuotes = CountLocalQuotes();
+            LaunchRecorder.SaveHooks.Clear();
+            InDialog<FormNewQuote>(() => m_oForm.CreateNewQuote(), oDialog =>
+            {
+                oDialog.Controls["QuoteName"].Text = "Doors";
+                oDialog.DialogResult = DialogResult.OK;
+            });
+            Assert.Equal(new[] { "AfterNewQuote", "BeforeQuoteSave", "BeforeQuoteSaveEvent", "AfterQuoteSave" }, LaunchRecorder.SaveHooks);
+            Assert.Equal(lQuotes + 1, CountLocalQuotes());
+
+            Guid gQuoteID = Guid.NewGuid();
+            InDialog<FormNewQuote>(() => gQuoteID = m_oForm.CreateNewQuote(), oDialog =>
+            {
+                oDialog.Controls["QuoteName"].Text = "Unsaved";
+                oDialog.DialogResult = DialogResult.OK;
+            });
+            Assert.Equal(Guid.Empty, gQuoteID);
+            Assert.Equal(lQuotes + 1, CountLocalQuotes());
+        }
+
+        [Fact]
+        public void TheCopyRunsTheSaveHooksAndTheCopyAndTheAlternateAreNotSavedWhenBeforeQuoteSaveRefuses()
+        {
+            clsQuotation oQuote = SaveQuoteWithLines("Windows");
+            LaunchRecorder.SaveHooks.Clear();
+            InDialog<FormNewQuote>(() => m_oForm.OnCopyQuote(oQuote.QuotationID), oDialog =>
+            {
+                oDialog.Controls["QuoteName"].Text = "Windows, second floor";
+                oDialog.DialogResult = DialogResult.OK;
+            });
+            Assert.Equal(new[] { "BeforeQuoteSave", "BeforeQuoteSaveEvent", "AfterQuoteSave" }, LaunchRecorder.SaveHooks);
+            long lQuotes = CountLocalQuotes();
+
+            Guid gCopy = Guid.NewGuid();
+            InDialog<FormNewQuote>(() => gCopy = m_oForm.OnCopyQuote(oQuote.QuotationID), oDialog =>
+            {
+                oDialog.Controls["QuoteName"].Text = "Unsaved";
+                oDialog.DialogResult = DialogResult.OK;
+            });
+            Assert.Equal(Guid.Empty, gCopy);
+            bool bMade = true;
+            InDialog<FormAlternateQuote>(() => bMade = m_oForm.OnCreateAlternateWithOptions(oQuote.QuotationID, null), oDialog =>
+            {
+                oDialog.Controls["QuoteName"].Text = "Unsaved";
+                oDialog.DialogResult = DialogResult.OK;
+            });
+            Assert.False(bMade);
+            Assert.Equal(lQuotes, CountLocalQuotes());
+        }
+
+        [Fact]
+        public void AServiceOrderIsSavedAsItsQuotesChildOnlyWhenBeforeServiceOrderSaveAllows()
+        {
+            clsQuotation oQuote = SaveQuoteWithLines("Windows");
+            WeltaRia.SimpleQuoteOperations oSQO = new WeltaRia.SimpleQuoteOperations(m_oAppObject);
+            clsQuotation oRefused = oQuote.CreateChildQuote(ChildQuoteTypes.ServiceOrderWithOpenQuantities, true);
+            oRefused.QuotationName = "Unsaved";
+            Assert.False(ZALDETIA.HelperClasses.QuoteHelper.SaveChildQuote(oQuote, oRefused, m_oAppObject, oSQO, m_oProgrammingPoints));
+            Assert.Equal(oQuote.QuotationID, LaunchRecorder.ServiceOrderParent);
+            Assert.Null(m_oAppObject.LocalDataAccess.GetQuoteLimitedInfo(oRefused.QuotationID, false));
+
+            clsQuotation oServiceOrder = oQuote.CreateChildQuote(ChildQuoteTypes.ServiceOrderWithOpenQuantities, true);
+            Assert.True(ZALDETIA.HelperClasses.QuoteHelper.SaveChildQuote(oQuote, oServiceOrder, m_oAppObject, oSQO, m_oProgrammingPoints));
+            Assert.Equal(oServiceOrder.QuotationID, LoadLocal(oQuote.QuotationID).ChildQuotes.Single().ChildID);
+            // A template is no service order: the hook doesn't run.
+            LaunchRecorder.ServiceOrderParent = Guid.Empty;
+            clsQuotation oTemplate = oQuote.CreateChildQuote(ChildQuoteTypes.Template, true);
+            oTemplate.QuotationName = "Unsaved";
+            Assert.True(ZALDETIA.HelperClasses.QuoteHelper.SaveChildQuote(oQuote, oTemplate, m_oAppObject, oSQO, m_oProgrammingPoints));
+            Assert.Equal(Guid.Empty, LaunchRecorder.ServiceOrderParent);
+        }
+
         clsQuotation SaveQuoteWithLines(string sName)
         {
             clsQuotation oQuote = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuotationName = sName, Status = QuoteStatus.Open };

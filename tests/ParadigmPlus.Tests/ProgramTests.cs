@@ -261,6 +261,42 @@ namespace ParadigmPlus.Tests
             ClosedQuote = closeQuoteInfo.Quote.QuotationID;
         }
 
+        /// <summary>The new-quote and save hooks in the order they ran; a quote named Unsaved is refused its save.</summary>
+        public static List<string> SaveHooks = new List<string>();
+
+        public override bool AfterNewQuote(NewQuoteInfo newQuoteInfo)
+        {
+            SaveHooks.Add("AfterNewQuote");
+            return true;
+        }
+
+        public override bool BeforeQuoteSave(BeforeQuoteSaveParameter param)
+        {
+            SaveHooks.Add("BeforeQuoteSave");
+            return param.Quote.QuotationName != "Unsaved";
+        }
+
+        public override bool BeforeQuoteSaveEvent(SaveQuoteInfo Param)
+        {
+            SaveHooks.Add("BeforeQuoteSaveEvent");
+            return true;
+        }
+
+        public override bool AfterQuoteSave(clsQuotation oQuote, clsApplicationObject oAppObject)
+        {
+            SaveHooks.Add("AfterQuoteSave");
+            return true;
+        }
+
+        /// <summary>The quote of the last service order saved; one named Unsaved is refused.</summary>
+        public static Guid ServiceOrderParent;
+
+        public override bool BeforeServiceOrderSave(CreateServiceOrderInfo Param)
+        {
+            ServiceOrderParent = Param.ParentQuote.QuotationID;
+            return Param.ChildQuote.QuotationName != "Unsaved";
+        }
+
         public override void BeforeLaunchBraberen(BeforeLaunchBraberenInfo launchInfo)
         {
             SignedInUser = launchInfo.AppObject.User.UserID;

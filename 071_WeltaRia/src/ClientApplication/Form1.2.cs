@@ -351,6 +351,8 @@ namespace WeltaRia.ClientApplication
                                     bKeepOverridePricingQuote);      
                             }
 		
+                            // A BeforeQuoteSave that refuses leaves the copy unsaved.
+                            retstatus = retstatus && m_oProgrammingPoints.BeforeQuoteSave(new BeforeQuoteSaveParameter(AppObject, oNewQuote));
                             if (retstatus) // reset only if no error
                             {
 							    // Dealer vendor quotes are copied before the save, so the saved
@@ -496,6 +498,7 @@ namespace WeltaRia.ClientApplication
                         true, false, SkipOpenQuoteCheck, false, string.Empty, false);
 
                     m_oProgrammingPoints.AfterQuoteSaveEvent(oSaveQuoteInfo);
+                    m_oProgrammingPoints.AfterQuoteSave(oNewQuote, AppObject);
 
                     // One total is recorded per line item that has installation charges, tagged
                     // with that master's brand.

@@ -424,6 +424,8 @@ namespace WeltaRia.ClientApplication
                 }
 
                 //call before save quote
+                if (!m_oProgrammingPoints.BeforeQuoteSave(new BeforeQuoteSaveParameter(AppObject, newQuote)))
+                    return false;
                 m_oProgrammingPoints.BeforeQuoteSaveEvent(new SaveQuoteInfo(AppObject, newQuote));
                 // and save
                 oSQO.SaveQuote(newQuote, true, true);

@@ -14,6 +14,7 @@ namespace ZALDETIA.HelperClasses
         /// </summary>
         public static bool SaveChildQuote(clsQuotation parentQuote, clsQuotation childQuote, clsApplicationObject appObject, SimpleQuoteOperations simpleQuoteOperations, AProgrammingPoints programmingPoints)
         {
+            if ((childQuote.ChildType == ChildQuoteTypes.ServiceOrder || childQuote.ChildType == ChildQuoteTypes.ServiceOrderWithOpenQuantities) && !programmingPoints.BeforeServiceOrderSave(new CreateServiceOrderInfo(appObject, childQuote) { ParentQuote = parentQuote })) return false;
             if (!simpleQuoteOperations.SaveQuote(childQuote, true, false, true))
                 return false;
             parentQuote.ChildQuotes.RemoveAll(relation => relation.ChildID == childQuote.QuotationID);
