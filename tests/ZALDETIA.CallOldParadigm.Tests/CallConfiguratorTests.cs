@@ -288,7 +288,8 @@ namespace ZALDETIA.CallOldParadigm.Tests
         {
             Directory.CreateDirectory(Path.GetDirectoryName(path));
             string[] references = AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic && File.Exists(a.Location)).Select(a => a.Location)
-                .Union(new[] { typeof(Windowset).Assembly.Location, typeof(WeltaRia.Data.LocalDataAccess).Assembly.Location }).ToArray();
+                .Union(new[] { typeof(Windowset).Assembly.Location, typeof(WeltaRia.Data.LocalDataAccess).Assembly.Location,
+                    typeof(WeltaRia.WebCommon.AWTSWebServicesCommonBinarySerialization).Assembly.Location }).ToArray();
             CompilerResults results = new CSharpCodeProvider().CompileAssemblyFromSource(new CompilerParameters(references, path), source);
             Assert.False(results.Errors.HasErrors, string.Join("\n", results.Errors.Cast<CompilerError>()));
         }
