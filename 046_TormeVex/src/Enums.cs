@@ -499,6 +499,11 @@ namespace TormeVex
         WindowAndDoor,
         WindowOrDoor,
         SunRoom,
+        Sunroom,
+        ccWindow,
+        ccSunRoom,
+        SingleWindow,
+        Stairs,
     }
     
     public enum ConfiguratorPreferenceType
@@ -591,6 +596,7 @@ namespace TormeVex
         SeldaVex,
         WinDoor = WindowAndDoor,
         Window = WindowAndDoor,
+        Wood,
     }
 
     public enum ContactShippingRequiredField

@@ -13,6 +13,7 @@ namespace ZALDETIA.Controls.PropControl
         /// <summary>Typed in, with a button that raises the control's ButtonClick.</summary>
         ButtonEdit,
         /// <summary>Shown with the icon of its ImageListIcon.</summary>
-        DropDownImageList
+        DropDownImageList,
+        Normal,
     }
 }

@@ -67,5 +67,9 @@ namespace WeltaRia
         NotSet,
         FrameToFrame,
         NoTipToTip,
+        ActualWidth,
+        NominalWidth,
+        MinimumWidth,
+        MaximumWidth,
     }
 }

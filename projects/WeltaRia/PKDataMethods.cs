@@ -22,5 +22,9 @@ namespace WeltaRia
         FENMERO,
         DBDriven = Database,
         Disabled = FENMERO + 1,
+        OLE,
+        Direct,
+        Messaging,
+        XML,
     }
 }

@@ -28,6 +28,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "UniqueMinorLineNumber": UniqueMinorLineNumber = bValue; break;
                 case "TouchQuoteUsesRealCatalogs": TouchQuoteUsesRealCatalogs = bValue; break;
                 case "VendorPKUsesVendorClients": VendorPKUsesVendorClients = bValue; break;
+                default: ProcessPKTestHarnessSetting(Name, sValue, bValue); break;
             }
         }
 

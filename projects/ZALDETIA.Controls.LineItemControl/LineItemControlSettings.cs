@@ -1,3 +1,5 @@
+using System.Drawing;
+using TormeVex;
 using TormeVex.Quotation;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.ApplicationObject;
@@ -26,6 +28,20 @@ namespace ZALDETIA.Controls.LineItemControl {
     public bool EditCtrPrice { get; set; }
     public bool DlrCustomPriceVisible { get; set; }
     public bool CtrCustomPriceVisible { get; set; }
+    public bool UseCustomerListPriceCodes { get; set; }
+
+    public bool LeadTimeVisible { get; set; }
+    public bool CommentVisible { get; set; }
+    public string CommentHeaderName { get; set; }
+    public bool PKVersionVisible { get; set; }
+    public bool EditCustomLIQuantity { get; set; }
+    public ConfiguratorStructList Configurators { get; set; }
+    public bool ColorUserEnteredParts { get; set; }
+    public Color QuantityColor { get; set; }
+    /// <summary>Only the first line item of a master gets a row under it.</summary>
+    public bool ShowFirstLIOnly { get; set; }
+    public bool UseWireFrameForImage { get; set; }
+    public bool ZeroLinesIsNotAnError { get; set; }
 
     /// <summary>A custom line item control is drawn when the configuration names its assembly.</summary>
     public bool ValidSettingsForCustomWPFControl {

@@ -26,7 +26,7 @@ namespace ZALDETIA.Controls.LineItemControl {
     public event EventHandler MouseRightClick;
     public event EventHandler Selected;
     public event DragEventHandler DragEnter;
-    public event EventHandler<LineItemEditType> Edited;
+    public event Action<LineItemEditType, LineItemEditedData> Edited;
 
     public WPFLineItemDisplayControl Parent { get; set; }
     public WPFLineItemControlListViewItem ParentListViewItem { get; set; }
@@ -110,18 +110,18 @@ namespace ZALDETIA.Controls.LineItemControl {
     /// <summary>Stores the edit on this row, then tells the list which value changed.</summary>
     public void LineItemEdited(LineItemEditType editType, LineItemEditedData data) {
       switch (editType) {
-        case LineItemEditType.Comment: Comment = (string)data.Value; break;
-        case LineItemEditType.LineNumber: LineNumber = (string)data.Value; break;
-        case LineItemEditType.SKUIdentifier: SKUIdentifier = (string)data.Value; break;
+        case LineItemEditType.Comment: Comment = (string)data.NewData; break;
+        case LineItemEditType.LineNumber: LineNumber = (string)data.NewData; break;
+        case LineItemEditType.SKUIdentifier: SKUIdentifier = (string)data.NewData; break;
         case LineItemEditType.Quantity:
         case LineItemEditType.MasterQuantity:
-          Quantity = double.Parse((string)data.Value, CultureInfo.CurrentCulture);
+          Quantity = double.Parse((string)data.NewData, CultureInfo.CurrentCulture);
           break;
-        case LineItemEditType.DealerPrice: DealerPrice = ((double)data.Value).ToString("c"); break;
-        case LineItemEditType.CustomerPrice: CustomerPrice = ((double)data.Value).ToString("c"); break;
-        case LineItemEditType.Rejected: Rejected = (bool?)data.Value == true; break;
+        case LineItemEditType.DealerPrice: DealerPrice = ((double)data.NewData).ToString("c"); break;
+        case LineItemEditType.CustomerPrice: CustomerPrice = ((double)data.NewData).ToString("c"); break;
+        case LineItemEditType.Rejected: Rejected = (bool?)data.NewData == true; break;
       }
-      Edited?.Invoke(this, editType);
+      Edited?.Invoke(editType, data);
     }
 
     public bool PriceRowIsVisible(LineItemPriceType priceType) {

@@ -8,6 +8,7 @@ namespace ZALDETIA.Controls.LineItemControl {
     DealerPrice,
     CustomerPrice,
     SKUIdentifier,
-    Rejected
+    Rejected,
+    Room
   }
 }

@@ -6,5 +6,15 @@ namespace WeltaRia
         Local,
         Remote,
         NoAppDomainReallyPoorHackForSSOP,
+        LocalSQLDatabase,
+        LocalXMLFile,
+        RemoteSQLServer,
+        USStandard,
+        WebServices,
+        LocalClosedBraberen,
+        Web,
+        Manager,
+        Tool,
+        Alternative,
     }
 }

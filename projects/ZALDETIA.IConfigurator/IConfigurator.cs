@@ -84,6 +84,9 @@ namespace WeltaRia
         DateTime LastModified { set; }
         Int32 LatestVersionNumber { get; set; }
         bool LoadNewLineItemMasterFromUnitConfig(ref string sLIM);
+        bool LoadLineItemMaster(string olom);
+        string EmailMessages { get; }
+        WeltaRia.Log.LogUtility CallerVerboseDebugLog { get; set; }
         LocalDataAccessTypes LocalDataAccessType { get; set; }
         bool LockMullType { set; }
         int ManufacturerMeasurementType { set; }
@@ -91,6 +94,8 @@ namespace WeltaRia
         bool ModifyBom(ref string BomXML, Guid LineItemID);
         bool NewEDILineItemMaster(ref string olom, string EdiData, ref string ErrorMessage);
         bool NewLineItemMasterFromQuickCode(ref string sParams);
+        bool NewLineItemMasterFromXML(ref string sParams);
+        bool NewLineItemMasterFromNameValuePairs(ref string param);
         bool NewLineItemMasterFromStandardSize(int windowsetID, string attributes, ref string lim, ref string widthDisplayName, ref string heightDisplayName, ref string nextWidthDisplayName, ref string nextHeightDisplayName, out string Results);
         bool NewLineItemMasterFromStockUnit(ref string sLIM);
         bool NewLineItemMasterFromWindowSetID(ref string sParams);

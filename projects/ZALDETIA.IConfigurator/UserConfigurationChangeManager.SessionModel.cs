@@ -15,6 +15,9 @@ namespace WeltaRia
         ChangeWorkflow = 4,
         ChangeWorkflowPart2 = 8,
         MullConfiguration = 16,
+        GlobalChangeAfterEditWorkFlow = 32,
+        CWSavingsRulesAfterEditChangesWorkFlow = 64,
+        TestScriptCreateLine = 128,
     }
 
     /// <summary>A change the user made to a question's answer, suggested again to a later workflow.</summary>

@@ -6,6 +6,7 @@ namespace TormeVex.Quotation
         Markup = 0,
         Margin,
         StandardCost,
-        None
+        None,
+        Customer,
     }
 }

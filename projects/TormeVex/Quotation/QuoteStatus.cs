@@ -39,5 +39,7 @@ namespace TormeVex.Quotation
         Ordered = WorkingWithEngineering + 1,
         Saved,
         FilteredOut,
+        New,
+        Dissected,
     }
 }

@@ -4,7 +4,9 @@ namespace WeltaRia
     public enum WindowAndDoorConfiguratorTypes
     {
         Standard,
-        Sunroom
+        Sunroom,
+        Single,
+        SunRoom,
     }
 
     /// <summary>A new line made from name/value pairs (NewLineItemMasterFromNameValuePairs).</summary>

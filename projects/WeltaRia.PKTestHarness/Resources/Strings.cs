@@ -21,6 +21,8 @@ namespace WeltaRia.PKTestHarness.Resources
         internal static string ClientUnavailable { get { return ResourceManager.GetString("ClientUnavailable"); } }
         internal static string ConfirmDeleteLine { get { return ResourceManager.GetString("ConfirmDeleteLine"); } }
         internal static string DiscountsHeading { get { return ResourceManager.GetString("DiscountsHeading"); } }
+        internal static string DisplayFormatForHotfixVersion { get { return ResourceManager.GetString("DisplayFormatForHotfixVersion"); } }
+        internal static string DisplayFormatForTestVersion { get { return ResourceManager.GetString("DisplayFormatForTestVersion"); } }
         internal static string EditFieldNotSupported { get { return ResourceManager.GetString("EditFieldNotSupported"); } }
         internal static string FailedToLoadQuote { get { return ResourceManager.GetString("FailedToLoadQuote"); } }
         internal static string FailedToLoadQuoteLine { get { return ResourceManager.GetString("FailedToLoadQuoteLine"); } }
