@@ -11,7 +11,8 @@ namespace ZALDETIA.GlobalChanges
     /// <summary>Starts the tracking of a configurator session's changes and applies them after a successful edit.</summary>
     public static class UserConfigurationChangesSessionData
     {
-        public static UserConfigurationChangeManager InitializeUserConfigurationChanges(UserConfigurationChangeWorkflows workflows, clsApplicationObject appObject, clsQuotation quote)
+        /// <summary>The touch quote assessments pass true for assessment, which the tracking does not read.</summary>
+        public static UserConfigurationChangeManager InitializeUserConfigurationChanges(UserConfigurationChangeWorkflows workflows, clsApplicationObject appObject, clsQuotation quote, bool assessment = false)
         {
             return new UserConfigurationChangeManager { TrackedWorkflow = workflows };
         }

@@ -4,24 +4,8 @@ using TormeVex;
 
 namespace WeltaRia
 {
-    /// <summary>A mulled unit's multilevel BOM: its common assemblies and one list per window.</summary>
-    public class MultilevelBomWrapper
-    {
-        public MultilevelBomList CommonAssemblies { get; set; }
-        public List<MultilevelBomList> WindowAssemblies { get; set; }
-    }
-
-    /// <summary>What the multilevel BOM viewer shows.</summary>
-    public class MultiLevelBomViewerParameters
-    {
-        public List<MultilevelBomWrapper> Wrappers { get; set; }
-
-        /// <summary>True for the manufacturer's own users.</summary>
-        public bool InternalUser { get; set; }
-    }
-
     /// <summary>
-    /// The configurator's multilevel BOM viewer: a tree of each mulled unit's common and window
+    /// The configurator's multilevel BOM viewer (over TormeVex's MultiLevelBomViewerParameters): a tree of each mulled unit's common and window
     /// assemblies with their parts (part numbers and quantities).
     /// </summary>
     public class MultilevelBomViewer : Form
