@@ -392,7 +392,7 @@ namespace WeltaRia.PKTestHarness
 		}
 
 	    /// <summary> Sets margin preferences for a list of line items </summary>
-		private void SetMarginPreferences(clsQuotation quote, System.Collections.ArrayList lineItemList, int brandID)
+		private void SetMarginPreferences(clsQuotation quote, System.Collections.IEnumerable lineItemList, int brandID)
 		{
 			// Without an application object, no preferences are set at all.
 			if (m_oAppObject == null) return;

@@ -14,7 +14,7 @@ namespace TormeVex
         public string QuestionDisplayName { get; set; }
         public string QuestionGroupDisplayName { get; set; }
         public Guid QuestionID { get; set; }
-        public string QuestionType { get; set; }
+        public int QuestionType { get; set; }
         public Guid WindowSetID { get; set; }
     }
 }
