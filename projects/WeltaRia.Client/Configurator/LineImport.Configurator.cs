@@ -18,6 +18,8 @@ namespace WeltaRia
         public bool EnableLogging { get; set; }
         public string LogMessages { get; set; }
         public List<FENMEROUnit> Units { get; } = new List<FENMEROUnit>();
+        /// <summary>The line's own pairs, apart from its units'.</summary>
+        public Dictionary<string, string> NameValues { get; } = new Dictionary<string, string>();
 
         /// <summary>The units and their pairs, one a line, for the import's log.</summary>
         public string GetDisplay()
@@ -35,8 +37,7 @@ namespace WeltaRia
         public string GetSerialization()
         {
             return new XElement("LineData", new XAttribute("EnableLogging", EnableLogging), new XAttribute("LogMessages", LogMessages ?? string.Empty),
-                Units.Select(u => new XElement("Unit", new XAttribute("ID", u.Id ?? string.Empty),
-                    u.NameValues.Select(p => new XElement("NameValue", new XAttribute("Name", p.Key), new XAttribute("Value", p.Value ?? string.Empty)))))).ToString();
+                SerializeNameValues(NameValues), Units.Select(SerializeUnit)).ToString();
         }
 
         public void LoadSerialization(string xml)
@@ -44,21 +45,71 @@ namespace WeltaRia
             XElement root = XElement.Parse(xml);
             EnableLogging = (bool?)root.Attribute("EnableLogging") ?? false;
             LogMessages = (string)root.Attribute("LogMessages");
+            LoadNameValues(root, NameValues);
             foreach (XElement unitElement in root.Elements("Unit"))
+                Units.Add(LoadUnit(unitElement));
+        }
+
+        private static IEnumerable<XElement> SerializeNameValues(Dictionary<string, string> nameValues)
+        {
+            return nameValues.Select(p => new XElement("NameValue", new XAttribute("Name", p.Key), new XAttribute("Value", p.Value ?? string.Empty)));
+        }
+
+        private static XElement SerializeUnit(FENMEROUnit unit)
+        {
+            return new XElement("Unit", new XAttribute("ID", unit.Id ?? string.Empty), SerializeNameValues(unit.NameValues),
+                unit.MullLocations.Select(m => new XElement("MullLocation", new XAttribute("Location", m.TargetMullLocation), new XAttribute("Targets", string.Join(",", m.TargetMullIDs)))),
+                unit.Units.OfType<FENMEROUnit>().Select(SerializeUnit));
+        }
+
+        private static void LoadNameValues(XElement element, Dictionary<string, string> nameValues)
+        {
+            foreach (XElement pair in element.Elements("NameValue"))
+                nameValues[(string)pair.Attribute("Name")] = (string)pair.Attribute("Value");
+        }
+
+        private static FENMEROUnit LoadUnit(XElement unitElement)
+        {
+            var unit = new FENMEROUnit { Id = (string)unitElement.Attribute("ID") };
+            LoadNameValues(unitElement, unit.NameValues);
+            foreach (XElement mull in unitElement.Elements("MullLocation"))
             {
-                var unit = new FENMEROUnit { Id = (string)unitElement.Attribute("ID") };
-                foreach (XElement pair in unitElement.Elements("NameValue"))
-                    unit.NameValues[(string)pair.Attribute("Name")] = (string)pair.Attribute("Value");
-                Units.Add(unit);
+                var location = new FENMEROMullLocation { TargetMullLocation = (FENMEROMullingLocation)System.Enum.Parse(typeof(FENMEROMullingLocation), (string)mull.Attribute("Location")) };
+                location.TargetMullIDs.AddRange(((string)mull.Attribute("Targets")).Split(','));
+                unit.MullLocations.Add(location);
             }
+            foreach (XElement subUnit in unitElement.Elements("Unit"))
+                unit.Units.Add(LoadUnit(subUnit));
+            return unit;
         }
     }
 
     /// <summary>A unit of an imported line: its ID and its name/value pairs.</summary>
-    public class FENMEROUnit
+    public class FENMEROBaseUnit
     {
         public string Id { get; set; }
         public Dictionary<string, string> NameValues { get; } = new Dictionary<string, string>();
+    }
+
+    /// <summary>A unit with the units mulled to it and where they mull.</summary>
+    public class FENMEROUnit : FENMEROBaseUnit
+    {
+        public List<FENMEROMullLocation> MullLocations { get; } = new List<FENMEROMullLocation>();
+        public List<FENMEROBaseUnit> Units { get; } = new List<FENMEROBaseUnit>();
+    }
+
+    /// <summary>The side of a unit another unit mulls to.</summary>
+    public enum FENMEROMullingLocation
+    {
+        Left,
+        Right
+    }
+
+    /// <summary>The units (by ID) mulled to one side of a unit.</summary>
+    public class FENMEROMullLocation
+    {
+        public FENMEROMullingLocation TargetMullLocation { get; set; }
+        public List<string> TargetMullIDs { get; } = new List<string>();
     }
 
     /// <summary>What an imported line maps to on one brand: its window sets, each with the pairs that answer it.</summary>
