@@ -205,7 +205,7 @@ namespace WeltaRia.PKTestHarness
                 var configuratorLineItem = new ConfiguratorLineItemMasterParams
                 {
                     LineItemMaster = oLIM,
-                    BaseLIMObjectForNewLine = CreateLIMObjectForNewLine(quote: oQuote)
+                    BaseLIMObjectForNewLine = CreateLIMObjectForNewLine(oQuote)
                 };
                 var cliSerialized = configuratorLineItem.GetSerialization();
                 // With multi-select, an edit can return additional masters in LineItemMasterList.
