@@ -499,6 +499,11 @@ namespace TormeVex
         WindowAndDoor,
         WindowOrDoor,
         SunRoom,
+        Sunroom,
+        ccWindow,
+        ccSunRoom,
+        SingleWindow,
+        Stairs,
     }
     
     public enum ConfiguratorPreferenceType
@@ -589,6 +594,7 @@ namespace TormeVex
         NewLoad,
         ConfigureExisting,
         SeldaVex,
+        Wood,
         WinDoor = WindowAndDoor,
         Window = WindowAndDoor,
         Services = ServiceOrder,

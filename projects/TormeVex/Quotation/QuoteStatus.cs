@@ -41,5 +41,7 @@ namespace TormeVex.Quotation
         FilteredOut,
         OrderChangeRequested,
         PendingClientOrder,
+        New,
+        Dissected,
     }
 }
