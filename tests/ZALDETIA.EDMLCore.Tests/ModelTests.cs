@@ -43,6 +43,24 @@ namespace ZALDETIA.EDMLCore.Tests
             Assert.Equal(Strip(Sill().GenerateStandaloneScript(new CSharpCodeProvider(), null)), Strip(script));
         }
 
+        [Fact]
+        public void TheLibrarysSimpleModelsAreAskedForByTheTypeNumberOfEDMLModels()
+        {
+            XmlDocument document = new XmlDocument();
+            document.AppendChild(Sill().GenerateEDML(document, document));
+            var dataAccess = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetEDMLModels"] = new System.Collections.Generic.List<WeltaRiaEditor.EDMLCoreModelDetails> {
+                new WeltaRiaEditor.EDMLCoreModelDetails { ID = 7, Name = "Sill", Definition = document.OuterXml } };
+            var models = new System.Collections.Generic.List<SimpleModel>();
+
+            Assert.True(CoreRoutines.LoadSimpleModelsFromDB(models, (WeltaRiaEditor.Data.IEditorDataAccess)dataAccess.GetTransparentProxy()));
+
+            // 025's own queries select the simple models by ModelTypes.SimpleModel's number.
+            Assert.Equal((int)ModelTypes.SimpleModel, Convert.ToInt32(dataAccess.Calls[0].Args[0]));
+            Assert.Equal(7, models[0].BackendID);
+            Assert.Equal("Width", models[0].Properties[0].ID);
+        }
+
         // Each component gets a new ID.
         private static string Strip(string script)
         {
