@@ -159,6 +159,8 @@ namespace WeltaRiaEditor
         CornerUnit,
         // 278, 271, 239: members of another version
         UNDEFINED = Standard,
+        NotSet = Standard,
+        None = Standard,
     }
     
     public enum ProductFilterMessage {
@@ -323,6 +325,7 @@ namespace WeltaRiaEditor
         None = NotSpecified,
         Undefined = NotSpecified,
         UNDEFINED = NotSpecified,
+        NotSet = NotSpecified,
     }
     
     /// <summary>
@@ -353,6 +356,8 @@ namespace WeltaRiaEditor
         ValueNotInOptionCollection,
         // 278, 271, 239: members of another version
         NonRestConfigurationOption,
+        AnsweredType,
+        NotAnsweredType,
         Answer = MultiChoiceAnswer,
         AnswerName = MultiChoiceAnswer,
         Combo = MultiChoiceAnswer,
@@ -370,6 +375,11 @@ namespace WeltaRiaEditor
         SingleSelect = MultiChoiceAnswer,
         Sliding = FreeNumeric,
         FreeForm = FreeText,
+        None = NotSpecified,
+        Question = NotSpecified,
+        Numeric = FreeNumeric,
+        FreeFormText = FreeText,
+        EqualToAnswerType = MultiChoiceAnswer,
     }
     
     public enum QuestionExtraFieldType {
@@ -423,8 +433,13 @@ namespace WeltaRiaEditor
         Cell,
         Code,
         NonRestConfigurationOption,
+        All,
+        KeyCode,
         Text = FreeText,
         List = MultiChoiceText,
+        FreeFormNumeric = FreeNumeric,
+        FreeFormText = FreeText,
+        MultiChoiceAnswer = MultiChoiceNumeric,
     }
     
     public enum QuickCodeTypes {
@@ -525,6 +540,18 @@ namespace WeltaRiaEditor
         Product,
         // 278, 271, 239: members of another version
         ShapeGroup,
+        DesignGrille,
+        DistributedGrille,
+        ParadigmQuoteSearch,
+        SimpleRuleColor,
+        SimpleRuleFactory,
+        SimpleRuleManufacturer,
+        SimpleRuleMaterial,
+        SimpleRuleProduct,
+        SimpleRuleQuestionProperty,
+        SimpleRuleWindowGroupProperty,
+        Equal = None,
+        Like = Series,
     }
     
     /// <summary>
@@ -597,6 +624,35 @@ namespace WeltaRiaEditor
         PropertyIndex,
         RangeLookup,
         Subunit,
+        ActionCode,
+        BomTemplate,
+        Color,
+        Custom,
+        CustomFunction,
+        CustomFunctionConditions,
+        DesignGrille,
+        DimensionType,
+        DistributedGrille,
+        Material,
+        Metadata,
+        MullWidth,
+        ParentAssembly,
+        QuestionGrille,
+        RuleDatabase,
+        SeriesTemplate,
+        SeriesTemplateForWindowSet,
+        SimpleRuleSourceQuestion,
+        SortedStringList,
+        TargetPartsList,
+        TemplateProductType,
+        UnitTemplate,
+        Window,
+        WindowDATarget,
+        WindowFieldQuestion,
+        WindowQATarget,
+        WindowSet,
+        WindowSetTemplateType,
+        WindowTemplateType,
         ParametricParameter = ParametricParameterValue,
         Question = SimpleRuleQuestion,
         DrawingParam = DrawingParameter,
@@ -830,6 +886,7 @@ namespace WeltaRiaEditor
         Polygonal = PolygonNotRectangle,
         // 278, 271, 239: members of another version
         NonRectangular,
+        NotSet = NotSpecified,
     }
     
     public enum SimpleRuleQuestionTypes {
@@ -932,6 +989,24 @@ namespace WeltaRiaEditor
         Dropdown,
         Grille_Pattern_Default,
         Integer_Default_Box,
+        BOMTemplate,
+        BomPart,
+        Color,
+        DesignGrille,
+        DistributedGrille,
+        Factory,
+        InternalActionCode,
+        LengthToExtensibleMullQuestion,
+        Manufacturer,
+        Material,
+        ParentAssembly,
+        ParentPart,
+        Product,
+        QuestionProperty,
+        RuleDatabase,
+        TargetAssemblyPart,
+        TargetBaseUnitPart,
+        WindowGroupProperty,
         WindowQuestionValue = WindowQuestion,
         WindowWrappingQuestionValue = WrappingQuestion,
         GrilleAppQuestionValue = GrilleAppQuestion,
@@ -947,6 +1022,20 @@ namespace WeltaRiaEditor
         WrapQuestion = WrappingQuestion,
         GALineItemQuestion = GrilleAppQuestion,
         DimensionAttribute = WindowDimension,
+        WindowQA = WindowQuestion,
+        WrappingQA = WrappingQuestion,
+        GrilleAppQA = GrilleAppQuestion,
+        GrillePatternQA = GrillePatternQuestion,
+        WindowDimensionQuestion = WindowDimension,
+        WindowSetDimensionQuestion = WindowSetDimension,
+        GroupDimensionQuestion = WindowGroupDimension,
+        WindowSetLayoutQuestion = LayoutQuestion,
+        MullValueQuestion = MullValue,
+        MullExtensibleQuestion = ExtensibleMullQuestion,
+        TargetBOMAssembly = TargetAssembly,
+        TargetBOMPart = TargetPart,
+        TargetBOMBaseUnit = TargetBaseUnit,
+        GrilleApplication = GrilleApp,
     }
     
     /// <summary>
@@ -1204,6 +1293,48 @@ namespace WeltaRiaEditor
         StepName,
         WidthLimitation,
         WindowRules,
+        AlertAuthorizeToPrice,
+        ApplyDiscount,
+        ApplyPriceFactor,
+        AvailableNotVisible,
+        CalculateDateHeaderField,
+        CalculateDateTableField,
+        CalculateNumericHeaderField,
+        CalculateNumericTableField,
+        CalculateOptionLevelDate,
+        CalculateOptionLevelNumeric,
+        CalculateOptionLevelString,
+        CalculatePriceUsingPOPSell,
+        CalculateStringHeaderField,
+        CalculateStringTableField,
+        Condition,
+        ConditionalCalculatedIncentive,
+        CopyOption,
+        DisplayFixedIncentiveMessage,
+        DisplayIncentivePercentageMessage,
+        DisplayIncentiveValueMessage,
+        DisplayMessage,
+        DisplayPercentageOfIncentiveMessage,
+        DisplayUnitDetailsMessage,
+        ExecuteAngularRS,
+        ExecuteCostingService,
+        ExecuteCrossCheck,
+        ExecuteDataTransferRule,
+        ExecuteFunction,
+        ExecuteRSReport,
+        HiddenNotAvailable,
+        Incentive,
+        LookupValueTypeIncentive,
+        PriceByCounterPricingRule,
+        PriceByPriceTable,
+        RequireOption,
+        RequireUnit,
+        RestrictUnit,
+        SetProductLevelDescription,
+        SetQuoteHeaderDescriptionToDisplayProperty,
+        SpecifyUnit,
+        UpdatePricingRollUp,
+        WarnIfOptionMissing,
         WindowDrawing = DetailDrawing,
         WindowDrawingParametric = SwitchDrawingParametric,
         WindowDrawingParameters = SetDrawingParameterValue,
@@ -1342,6 +1473,9 @@ namespace WeltaRiaEditor
         RightFrame,
         Left,
         Right,
+        // 278, 271, 239: members of another version
+        None = NotSpecified,
+        NotSet = NotSpecified,
     }
     
     /// <summary>
@@ -1365,6 +1499,9 @@ namespace WeltaRiaEditor
         TipToTipLayer,
         Panel,
         Insert,
+        // 278, 271, 239: members of another version
+        None = NotSpecified,
+        NotSet = NotSpecified,
     }
     
     public enum TQWinAssessmentTypes {
@@ -1408,6 +1545,7 @@ namespace WeltaRiaEditor
         ProductLayout,
         GrilleDefinition,
         GrilleIntercept,
+        MullProduct,
         BaseUnit = BaseProductType,
         PriceConfiguration = ProductConfiguration,
         SeriesCode = Series,

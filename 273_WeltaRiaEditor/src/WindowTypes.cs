@@ -56,5 +56,7 @@ namespace WeltaRiaEditor
         ClippedRightTriangle = 43,
         OffsetTriangle = 44,
         QuarterOvalRaceTrack = 45,
+        // 278: a member of another version
+        None = NotSet,
     }
 }

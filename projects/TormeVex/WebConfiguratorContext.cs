@@ -27,5 +27,6 @@ namespace TormeVex
         View,
         WebApi,
         WebBrabeRen,
+        ParadigmKnowledgebook,
     }
 }

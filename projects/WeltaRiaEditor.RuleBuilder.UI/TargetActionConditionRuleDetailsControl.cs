@@ -2,14 +2,16 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ActionControls;
+using WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ConditionControls;
 using WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.TargetControls;
 
 namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
 {
     /// <summary>
     /// The rule details' inner panel (written from RuleDetailsControl's calls and the hosted controls'
-    /// own checks): a rule's type calls for a target control above an action control; the panel shows
-    /// them, joins a target to the action that reads it, and hands each the load, check and save.
+    /// own checks): a rule's type calls for a target control above an action control, and the rule's
+    /// conditions below; the panel shows them, joins a target to the action that reads it, and hands
+    /// each the load, check and save.
     /// </summary>
     public class TargetActionConditionRuleDetailsControl : BaseControl
     {
@@ -79,6 +81,10 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
             _shown.Clear();
             _shownType = rule.RuleType;
             _shown.AddRange(CreateControls(rule));
+            // Below them, the rule's conditions (278's condition control).
+            var conditions = new StandardConditionControl { PriceBookID = rule.PriceBookID };
+            conditions.Initialize(_appObject);
+            _shown.Add(conditions);
             foreach (BaseControl control in _shown)
             {
                 control.Dock = DockStyle.Top;

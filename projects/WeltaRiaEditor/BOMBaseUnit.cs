@@ -5,5 +5,10 @@ namespace WeltaRiaEditor
     {
         public int ID { get; set; }
         public string Name { get; set; }
+
+        public BOMBaseUnit() { }
+
+        // 278's condition control names the base unit it picks by its ID and the name shown for it.
+        public BOMBaseUnit(int id, string name) { ID = id; Name = name; }
     }
 }

@@ -82,6 +82,8 @@ namespace WeltaRiaEditor
         WindowGroupWidthCondition,
         WindowLocationCondition,
         WrappingHeightCondition,
-        WrappingWidthCondition
+        WrappingWidthCondition,
+        and,
+        or
     }
 }

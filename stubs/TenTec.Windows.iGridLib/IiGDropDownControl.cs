@@ -11,5 +11,7 @@ namespace TenTec.Windows.iGridLib
         object GetItemValue(object item);
 
         int GetItemImageIndex(object item);
+
+        object SelectedItem { get; set; }
     }
 }

@@ -40,10 +40,14 @@ namespace TenTec.Windows.iGridLib
             set { State.Style = value; }
         }
 
-        /// <summary>The drop-down item the value was chosen from.</summary>
+        /// <summary>The drop-down item the value was chosen from; else the drop-down's item holding the value.</summary>
         public object AuxValue
         {
-            get { return State.AuxValue; }
+            get
+            {
+                iGDropDownList list = State.AuxValue == null && Value != null ? DropDownList() : null;
+                return list == null ? State.AuxValue : list.GetItemByValue(Value, false);
+            }
             set { State.AuxValue = value; }
         }
 

@@ -14,6 +14,13 @@ namespace TenTec.Windows.iGridLib
 
         public iGDropDownListItemCollection Items { get; private set; }
 
+        /// <summary>When true, a typed text takes the item of that text (GetItemByText).</summary>
+        public bool AutoSubstitution { get; set; }
+
+        public iGSearchAsTypeSettings SearchAsType { get; } = new iGSearchAsTypeSettings();
+
+        public object SelectedItem { get; set; }
+
         public object GetItemByValue(object value, bool firstByOrder)
         {
             return Items.Find(item => Equals(item.Value, value));

@@ -25,6 +25,9 @@ namespace TenTec.Windows.iGridLib
             }
         }
 
+        /// <summary>The line at the frozen columns' edge.</summary>
+        public iGPenStyle ColsEdge { get; } = new iGPenStyle(System.Drawing.SystemColors.ControlDark, 1, System.Drawing.Drawing2D.DashStyle.Solid);
+
         internal void Freeze(DataGridViewColumn column)
         {
             column.Frozen = column.Index < m_iColCount;

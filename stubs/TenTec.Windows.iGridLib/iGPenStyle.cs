@@ -15,7 +15,7 @@ namespace TenTec.Windows.iGridLib
 
         public Color Color { get; private set; }
 
-        public int Width { get; private set; }
+        public int Width { get; set; }
 
         public DashStyle DashStyle { get; private set; }
     }

@@ -19,9 +19,10 @@ namespace TenTec.Windows.iGridLib
             get { return new iGCell(m_oOwner, m_oRow.Cells[colKey]); }
         }
 
+        /// <summary>Index -1 is the row text cell, the row text column's.</summary>
         public iGCell this[int colIndex]
         {
-            get { return new iGCell(m_oOwner, m_oRow.Cells[colIndex]); }
+            get { return new iGCell(m_oOwner, m_oRow.Cells[colIndex < 0 ? m_oOwner.RowTextCol.Index : colIndex]); }
         }
     }
 }

@@ -5,6 +5,9 @@ namespace TenTec.Windows.iGridLib
     {
         public int ColIndex { get; set; }
 
+        /// <summary>The column's key, where it was named so.</summary>
+        public string ColKey { get; set; }
+
         public iGSortOrder SortOrder { get; set; }
     }
 }

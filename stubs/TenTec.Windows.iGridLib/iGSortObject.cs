@@ -23,6 +23,12 @@ namespace TenTec.Windows.iGridLib
             m_alItems.Add(new iGSortItem { ColIndex = colIndex, SortOrder = sortOrder });
         }
 
+        /// <summary>A column named by its key; the stand-in sorts it by the column's sort type.</summary>
+        public void Add(string colKey, iGSortOrder sortOrder, iGSortType sortType)
+        {
+            m_alItems.Add(new iGSortItem { ColKey = colKey, SortOrder = sortOrder });
+        }
+
         public void Clear()
         {
             m_alItems.Clear();

@@ -5,6 +5,9 @@ namespace TenTec.Windows.iGridLib
     {
         ByValue,
         ByAuxValue,
-        None
+        None,
+        // 278's condition control names these; the stand-in sorts them by the cells' values, as ByValue.
+        ByText,
+        Custom
     }
 }

@@ -36,10 +36,10 @@ namespace TenTec.Windows.iGridLib
             for (int i = 0; i < SortObject.Count; i++)
             {
                 iGSortItem item = SortObject[i];
-                iGCol col = Cols[item.ColIndex];
+                iGCol col = item.ColKey == null ? Cols[item.ColIndex] : Cols[item.ColKey];
                 if (col.SortType == iGSortType.None)
                     continue;
-                Func<DataGridViewRow, object> key = r => col.SortType == iGSortType.ByAuxValue ? Cells[r.Index, item.ColIndex].AuxValue : r.Cells[item.ColIndex].Value;
+                Func<DataGridViewRow, object> key = r => col.SortType == iGSortType.ByAuxValue ? Cells[r.Index, col.Index].AuxValue : r.Cells[col.Index].Value;
                 sorted = item.SortOrder == iGSortOrder.Descending ? sorted.ThenByDescending(key, ValueComparer) : sorted.ThenBy(key, ValueComparer);
             }
             SetRows(sorted.ToList());

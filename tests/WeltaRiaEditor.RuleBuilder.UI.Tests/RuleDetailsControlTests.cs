@@ -13,9 +13,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
         public void ARuleOpenedInTheDetailsFormShowsTheControlsItsTypeCallsForAndSavesThroughThem()
         {
             // The editor's app object over a data access with no lookups, without its database start.
-            var appObject = (EditorAppObject)FormatterServices.GetUninitializedObject(typeof(EditorAppObject));
-            typeof(EditorAppObject).GetField("m_oEditorDA", BindingFlags.NonPublic | BindingFlags.Instance)
-                .SetValue(appObject, (IEditorDataAccess)new ActionControlTests.NoLookupsDataAccess().GetTransparentProxy());
+            var appObject = WeltaRiaEditor.Tests.EditorMemory.Editor();
             var group = new RuleDefinition { RuleType = SimpleRuleTypes.PriceModifier, GroupName = "Mulls", PriceModType = PriceModTypes.PerMull, ActionInformation = new PricingRuleAction() };
             var nfrc = new RuleDefinition { RuleType = SimpleRuleTypes.NFRC, ActionInformation = new ActionInformation { Action = SRActions.Set, TargetQuestion = new SimpleRuleQuestion { AnswerValue = "0.30" } } };
             var form = new Forms.RuleDetailsForm(false, appObject);

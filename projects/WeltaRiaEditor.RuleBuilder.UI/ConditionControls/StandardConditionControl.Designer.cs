@@ -99,7 +99,6 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             this.iGridConditions.Dock = DockStyle.Fill;
             this.iGridConditions.DefaultCol.CellStyle = this.iGrid1DefaultCellStyle;
             this.iGridConditions.DefaultCol.ColHdrStyle = this.iGrid1DefaultColHdrStyle;
-            this.iGridConditions.RowTextCol.CellStyle = this.iGrid1RowTextColCellStyle;
             this.iGridConditions.CellClick += new iGCellClickEventHandler(this.iGridConditions_CellClick);
             this.iGridConditions.RowHdrClick += new iGRowHdrClickEventHandler(this.iGridConditions_RowHdrClick);
             this.iGridConditions.KeyDown += new KeyEventHandler(this.iGridConditions_KeyDown);

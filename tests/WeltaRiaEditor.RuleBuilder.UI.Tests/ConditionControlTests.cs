@@ -1,0 +1,33 @@
+using System.Linq;
+using System.Windows.Forms;
+using TenTec.Windows.iGridLib;
+using Xunit;
+
+namespace WeltaRiaEditor.RuleBuilder.UI.Tests
+{
+    public class ConditionControlTests
+    {
+        [Fact]
+        public void AConditionAssignedFromTheFieldTreeIsSavedToTheRuleThroughTheDetailsForm()
+        {
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.PriceModifier, GroupName = "Mulls", PriceModType = PriceModTypes.PerMull, ActionInformation = new PricingRuleAction() };
+            var form = new Forms.RuleDetailsForm(false, WeltaRiaEditor.Tests.EditorMemory.Editor());
+            form.Show();
+            form.SourceRuleDefinition = rule;
+            var tree = (TreeView)form.Controls.Find("tvAvailableFields", true).Single();
+            var grid = (iGrid)form.Controls.Find("iGridConditions", true).Single();
+
+            tree.SelectedNode = tree.Nodes["WindowGroup"].Nodes["WindowGroupWidth"];
+            ((Button)form.Controls.Find("btnAssign", true).Single()).PerformClick();
+            // The case's group row, then the condition: the field, an equal relationship and a value to enter.
+            iGRow condition = grid.Rows.Single(row => row.Type == iGRowType.Data);
+            Assert.Equal("Window group width", condition.Cells["Field"].Value);
+            Assert.Equal(ConditionTypes.Equal, condition.Cells["Relationship"].Value);
+            condition.Cells["Value"].Value = 48;
+
+            Assert.Null(MessageBoxCloser.Run(() => ((Button)form.Controls.Find("btnSave", true).Single()).PerformClick()));
+            Assert.Equal(DialogResult.OK, form.DialogResult);
+            Assert.Equal(48f, rule.ConditionInformation.WindowGroupWidth);
+        }
+    }
+}
