@@ -1,8 +1,5 @@
 using System.Linq;
-using System.Reflection;
-using System.Runtime.Serialization;
 using System.Windows.Forms;
-using WeltaRiaEditor.Data;
 using Xunit;
 
 namespace WeltaRiaEditor.RuleBuilder.UI.Tests
