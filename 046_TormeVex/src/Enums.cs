@@ -138,13 +138,13 @@ namespace TormeVex
         FLOW,
         ABY_BOTH_STACK_W_FIRST,
         GUI,
-        Unanswered = UnAnswered,
         API,
         ASSESSMENT_DUMMY,
         Conversion,
         PPConfigurator_APIInvokation,
         SystemCommonLogic,
         TQCustomerWithSalesMan,
+        Unanswered = UnAnswered,
         UserInterface = User,
     }
 

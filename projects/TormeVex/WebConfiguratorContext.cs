@@ -28,5 +28,6 @@ namespace TormeVex
         WebApi,
         WebBrabeRen,
         ViewerPKIQ,
+        ParadigmKnowledgebook,
     }
 }
