@@ -279,10 +279,11 @@ namespace ZALDETIA.SchedulerNET
             return Convert.ToString(Scalar("GetScheduleName", "@ScheduleID", ScheduleID));
         }
 
-        /// <summary>Fills the view with the work orders of the groups; Filter is the caller's SQL condition.</summary>
+        /// <summary>Fills the view with the work orders of the groups, each tagged with its work order (the paperwork reads the tags'); Filter is the caller's SQL condition.</summary>
         public virtual void GetOrdersForWorkOrderGroup(IView View, List<int> WorkOrderGroupIDs, string Filter, int Type)
         {
-            FillViewItems(View, Query("GetOrdersForWorkOrderGroup", "@WorkOrderGroupIDs", string.Join(",", WorkOrderGroupIDs), "@Filter", Filter, "@Type", Type));
+            FillViewItems(View, Query("GetOrdersForWorkOrderGroup", "@WorkOrderGroupIDs", string.Join(",", WorkOrderGroupIDs), "@Filter", Filter, "@Type", Type),
+                row => new WorkOrderViewTag { WorkOrderNumber = Convert.ToString(row["WorkOrderNumber"]), WorkOrder = FillObject<WorkOrder>(row) });
         }
 
         public virtual double GetNumberOfBackOrdersForLineItemOnShipment(int ShipmentID, Guid LineItemID)

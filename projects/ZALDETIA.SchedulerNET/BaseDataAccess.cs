@@ -144,7 +144,7 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>The first result set of a scheduler stored procedure (empty when it returns none).</summary>
-        protected DataTable Query(string procedure, params object[] parameters)
+        protected virtual DataTable Query(string procedure, params object[] parameters)
         {
             DataSet result = QuerySet(procedure, parameters);
             return result.Tables.Count > 0 ? result.Tables[0] : new DataTable();

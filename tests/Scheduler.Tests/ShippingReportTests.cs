@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
+using System.Data;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
@@ -14,19 +15,19 @@ namespace ZALDETIA.SchedulerNET.Tests
     /// <summary>The shipping report selection's calls.</summary>
     public partial class ScreenData
     {
-        public WorkOrderList GroupOrders = new WorkOrderList();
+        public DataTable GroupOrders = Table("WorkOrderNumber", "WorkOrderGroupID", "ShipName", "Quantity", "QuoteHeader");
 
         public override ArrayList GetAllScheduleDefaultActiveReports(ZALDETIA.User.clsUser User, SchedulerActiveReportTypes Type)
         {
             return new ArrayList();
         }
 
-        public override void GetOrdersForWorkOrderGroup(IView View, List<int> WorkOrderGroupIDs, string Filter, int Type)
+        protected override DataTable Query(string procedure, params object[] parameters)
         {
-            Writes.Add("orders of groups " + string.Join(",", WorkOrderGroupIDs));
-            View.ViewItems.Clear();
-            foreach (WorkOrder order in GroupOrders)
-                View.ViewItems.Add(new ViewItem { Tag = new WorkOrderViewTag { WorkOrder = order } });
+            if (procedure != "GetOrdersForWorkOrderGroup")
+                return base.Query(procedure, parameters);
+            Writes.Add("orders of groups " + parameters[1]);
+            return GroupOrders;
         }
 
         public override double GetNumberOfBackOrdersForLineItemOnShipment(int ShipmentID, Guid LineItemID)
@@ -46,8 +47,8 @@ namespace ZALDETIA.SchedulerNET.Tests
         [Fact]
         public void TheShippingReportsOfAShortLoadedShipmentIncludeTheExceptionReportAndItsPackingSlipWritesTheGroupsLineItemOnceUnderTheGroupsNumberAndQuantity()
         {
-            m_oData.GroupOrders.Add(new WorkOrder { WorkOrderNumber = "5001 1of2", WorkOrderGroupID = 4, ShipName = "Harbor Homes", Quantity = 1, QuoteHeader = "<header />" });
-            m_oData.GroupOrders.Add(new WorkOrder { WorkOrderNumber = "5001 2of2", WorkOrderGroupID = 4, ShipName = "Harbor Homes", Quantity = 1, QuoteHeader = "<header />" });
+            m_oData.GroupOrders.Rows.Add("5001 1of2", 4, "Harbor Homes", 1, "<header />");
+            m_oData.GroupOrders.Rows.Add("5001 2of2", 4, "Harbor Homes", 1, "<header />");
             m_oData.ScheduleReports.Add(new SchedulerActiveReport { Name = "Packing Slip", ReportType = SchedulerActiveReportTypes.PackingSlip,
                 Definition = "<Report><Section Type=\"Detail\"><TextBox DataField=\"WorkOrderNumber\" /></Section></Report>", RecordSetPattern = "/PackingSlips/PackingSlip/Customers/Customer/WorkOrders/WorkOrder" });
             Form selection = null;
