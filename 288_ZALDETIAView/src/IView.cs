@@ -50,7 +50,9 @@ namespace ZALDETIA.View
     /// And is 0 and is therefore the default value.
     /// </summary>
     And,
-    Or
+    Or,
+    Mandatory = And,
+    Optional = Or
   }
 
   #endregion //End Delegates and Enumerations

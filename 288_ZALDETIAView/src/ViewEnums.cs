@@ -22,6 +22,10 @@ namespace ZALDETIA.View
         ReceivedQuantity = 5,
         PartNumber = 6,
         PartDescription = 7,
+        YesNo,
+        ExpediteDate,
+        Dollar,
+        ProductionDays
     }
 
     /// <summary>
@@ -48,6 +52,22 @@ namespace ZALDETIA.View
         UnrelatedBatchnumber = 16,
         UnrelatedBin = 17,
         UnrelatedCart = 18,
+        ShopDate,
+        LastScheduleDate,
+        LastScheduleShopDate,
+        LastScheduleStartDate,
+        LastScheduleStartDateAndTime,
+        LastScheduleCompletionDateAndTime,
+        ConstraintDateColumn,
+        Priority,
+        SchedulingPriority,
+        SchedulingAssignedDateColumn,
+        QuantityOrdered,
+        QuantityComplete,
+        QuantityPacked,
+        QuantityInventoried,
+        EstimatedHours,
+        BalanceHours
     }
 
     /// <summary>
@@ -214,6 +234,7 @@ namespace ZALDETIA.View
         View = 0,
         Data = 1,
         Both = 2,
+        ScheduleView
     }
 
     /// <summary>
@@ -266,6 +287,16 @@ namespace ZALDETIA.View
         InternalShipments = 41,
         Custom = 42,
         LineItemImageElseLineItemMasterImage = 43,
+        ViewFieldExtraData,
+        QuoteHeader,
+        PurchasedPartViewFields,
+        TableWorkOrders,
+        NN_WO_LI_Vendor,
+        TableAccounts,
+        TableJobs,
+        TableItemImages,
+        AssemblyFinishingUsers,
+        AssemblyReportingGroupsCurrent
     }
 
     /// <summary>
@@ -324,6 +355,10 @@ namespace ZALDETIA.View
         Trucks = 23,
         Text,
         Checkbox,
+        Hidden,
+        XmlData,
+        ExtraData,
+        PurchasedPart
     }
 
     /// <summary>
@@ -424,5 +459,6 @@ namespace ZALDETIA.View
         Branch = 1,
         Department = 2,
         Workstation = 3,
+        OuterJoin
     }
 }

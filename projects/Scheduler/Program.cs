@@ -95,6 +95,7 @@ namespace ZALDETIA.SchedulerNET
             BaseDataAccess dataAccess = CreateDataAccess(config);
             dataAccess.Initialize(config.BraberenConnectionString, config.SchedulerConnectionString, config.ParadigmPlusConnectionString,
                 Guid.Empty, config, appObject.User, config.FENMEROConnectionString);
+            dataAccess.ApplicationConfig = appObject.AppConfig;
             mainWindow = new FormScheduler(appObject, dataAccess, config);
             return null;
         }

@@ -19,7 +19,7 @@ namespace ZALDETIA.View
     /// Serialized as one element named after the view's class, holding the view's properties, its
     /// fields and sort columns, and optionally its items.
     /// </summary>
-    public class BaseView : IView
+    public partial class BaseView : IView
     {
         protected ViewTypes m_eViewType;
 
