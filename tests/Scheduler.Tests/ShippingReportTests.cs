@@ -22,8 +22,14 @@ namespace ZALDETIA.SchedulerNET.Tests
             return new ArrayList();
         }
 
+        /// <summary>The rows the server's procedures answer with.</summary>
+        public Dictionary<string, DataTable> Procedures = new Dictionary<string, DataTable>();
+
         protected override DataTable Query(string procedure, params object[] parameters)
         {
+            DataTable rows;
+            if (Procedures.TryGetValue(procedure, out rows))
+                return rows;
             if (procedure != "GetOrdersForWorkOrderGroup")
                 return base.Query(procedure, parameters);
             Writes.Add("orders of groups " + parameters[1]);
