@@ -1196,7 +1196,7 @@ namespace ZALDETIA.SchedulerNET
                         }
                         break;
                     // Auto Transmit Machine
-                    case ViewFieldDBTable.AutoTransmitMachine:
+                    case ViewFieldDBTable.AssemblyToMasterSchedule:
                         if (oViewField.Filters.Count > 0)
                         {
                             m_oDataAccess.GenerateFilterClause(oViewField, "ATMS." + sSqlClause, ref sSqlWhere2);
@@ -1216,7 +1216,7 @@ namespace ZALDETIA.SchedulerNET
                         }
                         break;
                     // Client
-                    case ViewFieldDBTable.Client:
+                    case ViewFieldDBTable.Clients:
                         if (oViewField.Filters.Count > 0)
                         {
                             exist_clientColumns = true;
@@ -1235,7 +1235,7 @@ namespace ZALDETIA.SchedulerNET
                         }
                         break;
                     // Line Item
-                    case ViewFieldDBTable.LineItem:
+                    case ViewFieldDBTable.LineItems:
                         if (oViewField.Filters.Count > 0)
                         {
                             m_oDataAccess.GenerateFilterClause(oViewField, "LI." + sSqlClause, ref sSqlFromWhere);
@@ -1291,7 +1291,7 @@ namespace ZALDETIA.SchedulerNET
                         }
                         break;
                     // Quote
-                    case ViewFieldDBTable.Quote:
+                    case ViewFieldDBTable.Quotes:
                         if (oViewField.Filters.Count > 0)
                         {
                             // ContactName and QuoteHeaderComp filters are never turned into a
@@ -1306,7 +1306,7 @@ namespace ZALDETIA.SchedulerNET
                         }
                         break;
                     // Shipment
-                    case ViewFieldDBTable.Shipment:
+                    case ViewFieldDBTable.Shipments:
                         if (oViewField.Filters.Count > 0)
                         {
                             exist_shipmentColumns = true;
@@ -1325,7 +1325,7 @@ namespace ZALDETIA.SchedulerNET
                         }
                         break;
                     // InternalShipment
-                    case ViewFieldDBTable.InternalShipment:
+                    case ViewFieldDBTable.InternalShipments:
                         if (oViewField.Filters.Count > 0)
                         {
                             exist_InternalshipmentColumns = true;
@@ -1352,7 +1352,7 @@ namespace ZALDETIA.SchedulerNET
                         }
                         break;
                     // Work Order
-                    case ViewFieldDBTable.WorkOrder:
+                    case ViewFieldDBTable.WorkOrders:
                         if (oViewField.Filters.Count > 0)
                         {
                             // Shipping method and zone filters go to the quote/line-item side and

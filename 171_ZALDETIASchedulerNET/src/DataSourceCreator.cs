@@ -40,7 +40,7 @@ namespace ZALDETIA.SchedulerNET
 			if (m_oDefinition == null)
 			{
 				m_oDefinition = new DataDefinition();
-				m_oDefinition.RecordPattern = DataDefinitionRecordPattern.None;
+				m_oDefinition.RecordPattern = DataDefinitionRecordPattern.WorkOrder;
 			}
 		}
 
@@ -52,16 +52,16 @@ namespace ZALDETIA.SchedulerNET
 			using (XmlTextWriter writer = new XmlTextWriter(sw))
 			{
 			writer.Formatting = Formatting.Indented;
-			if (m_oDefinition.RecordPattern == DataDefinitionRecordPattern.None)
+			if (m_oDefinition.RecordPattern == DataDefinitionRecordPattern.WorkOrder)
 			{
 				GenerateWorkOrderDataSource(writer);
 			}
-			else if (m_oDefinition.RecordPattern == DataDefinitionRecordPattern.Assemblies)
+			else if (m_oDefinition.RecordPattern == DataDefinitionRecordPattern.Assembly)
 			{
 				WorkOrderList assemblyWorkOrders = BreakWorkOrdersIntoAssemblies();
 				GenerateAssemblyDataSource(assemblyWorkOrders, writer);
 			}
-			else if (m_oDefinition.RecordPattern == DataDefinitionRecordPattern.Parts)
+			else if (m_oDefinition.RecordPattern == DataDefinitionRecordPattern.Part)
 			{
 				WorkOrderList partWorkOrders = BreakWorkOrdersIntoParts();
 				GeneratePartDataSource(partWorkOrders, writer);
@@ -303,7 +303,7 @@ namespace ZALDETIA.SchedulerNET
 						// element name, and XmlTextWriter rejects names with those characters.
 						string instructionName = instruction.Name.Replace(" ", "").Replace("/", "");
 						writer.WriteStartElement(instructionName);
-						writer.WriteString(instruction.Value);
+						writer.WriteString(Convert.ToString(instruction.Value));
 						writer.WriteEndElement();
 					}
 				}
@@ -319,7 +319,7 @@ namespace ZALDETIA.SchedulerNET
 
 						foreach(MultilevelBomInstruction instruction in wo.MultiLevelBom.Instructions)
 						{
-							if (instruction.InstructionType == oDDI.InstructionType)
+							if (instruction.InstructionType.ToString() == oDDI.InstructionType.ToString())
 							{
 								curCount++;
 								string val = string.Empty;
@@ -329,11 +329,11 @@ namespace ZALDETIA.SchedulerNET
 									// Numeric values are rounded up to the nearest 1/64 and shown
 									// as a fraction. Any value that fails to parse or convert is
 									// written unchanged.
-									val = GeneralMath.ConvertDecimalToFraction(float.Parse(instruction.Value), 1.0f/64.0f, GeneralMath.RoundDirection.UpNearest);
+									val = GeneralMath.ConvertDecimalToFraction(float.Parse(Convert.ToString(instruction.Value)), 1.0f/64.0f, GeneralMath.RoundDirection.UpNearest);
 								}
 								catch
 								{
-									val = instruction.Value;
+									val = Convert.ToString(instruction.Value);
 								}
 								writer.WriteStartElement(instruction.InstructionType.ToString() + curCount.ToString());
 								writer.WriteString(val);

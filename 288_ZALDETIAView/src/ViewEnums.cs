@@ -448,6 +448,7 @@ namespace ZALDETIA.View
         Capacity = 8,
         Others = 9,
         None = -1,
+        Default = 10,
     }
 
     /// <summary>

@@ -92,6 +92,7 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Setup", "Rework Codes", () => { FormAddEditReworkCodes form = new FormAddEditReworkCodes(); form.Initialize(m_oDataAccess, ReworkCodeSelectEditControl.ReworkCodeEditMode.Edit); return form; });
             AddScreen("Setup", "Back Order Reasons", () => { FormAddEditBackOrderReasons form = new FormAddEditBackOrderReasons(); form.Initialize(m_oDataAccess, BackOrderReasonSelectEditControl.BackOrderReasonEditMode.Edit); return form; });
             AddScreen("Reports", "Status Report", () => new FormStatusReport(m_oDataAccess, m_oAppObject.User));
+            AddScreen("Reports", "Backlog Report", () => new FormBacklogReport(m_oDataAccess, Icon, m_oAppObject));
             // As the inventory manager's menu (226) shows it: only when configured and for a user with the right.
             if (m_oConfig.TrackPointMassMaintenance && BaseDataAccess.GetUserSecurity(m_oAppObject.User, "MPTrackPointMassMaintenance"))
                 AddScreen("Inventory", "TrackPoint Mass Maintenance", () => new TrackPointMaintenance.FormMaintenanceMain(m_oConfig, Icon, m_oAppObject.User,

@@ -78,6 +78,13 @@ namespace ZALDETIA.SchedulerNET
             }
         }
 
+        /// <summary>Adds the field's filters on the column (ViewHelper's clause) to the clause, after " AND " when it holds one already.</summary>
+        public virtual void GenerateFilterClause(ViewField Field, string Column, ref string Clause)
+        {
+            string filter = ViewHelper.GenerateFilterClause(Field, Column);
+            Clause = string.IsNullOrWhiteSpace(Clause) ? filter : Clause + " AND " + filter;
+        }
+
         public virtual bool DoesSecuritySettingExist(string SecuritySetting)
         {
             return Convert.ToBoolean(Scalar("DoesSecuritySettingExist", "@SecuritySetting", SecuritySetting));

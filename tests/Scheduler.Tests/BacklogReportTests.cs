@@ -1,0 +1,20 @@
+using System.Windows.Forms;
+using Xunit;
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    /// <summary>The backlog report (082's FormBacklogReport).</summary>
+    public partial class ScreenTests
+    {
+        [Fact]
+        public void TheBacklogReportOpensFromTheReportsMenuAndReportsTheUnreachableServerOnReadingAndListingItsSchedules()
+        {
+            Form report = null;
+            var said = MessageBoxCloser.Answer(() => report = (Form)m_oWindow.OpenScreen("Reports/Backlog Report"), dialog => DialogResult.OK);
+
+            Assert.Equal(new[] { "Error", "Error" }, said);
+            Assert.Empty(Find<CheckedListBox>(report, "clbSchedules").Items);
+            report.Dispose();
+        }
+    }
+}
