@@ -17,15 +17,4 @@ namespace TormeVex.Quotation
             return LineItemMasters.IndexOf(lineItemMaster);
         }
     }
-
-    public partial class clsLineItem
-    {
-        /// <summary>Puts the item and each of its sub lines in the room.</summary>
-        public void SetAllRoom(string room)
-        {
-            Room = room;
-            foreach (clsLineItem subLine in LineItems)
-                subLine.SetAllRoom(room);
-        }
-    }
 }
