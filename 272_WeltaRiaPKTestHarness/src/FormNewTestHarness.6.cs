@@ -119,7 +119,7 @@ namespace WeltaRia.PKTestHarness
             }
 
             m_lBrands.Add(BrandsHelper.GetDefaultBrand(m_oToolsConfig.ParadigmPlusDBName));
-			m_lBrands.AddRange(BrandsHelper.GetBrands(sDbPath, IsWebMode, BrandStatus.Active, true, GetLocalDBPassword(mdbType, GetPPlusMDBPath())));
+			m_lBrands.AddRange(BrandsHelper.GetBrands(sDbPath, IsWebMode, BrandStatus.Active, null, true, GetLocalDBPassword(mdbType, GetPPlusMDBPath())));
 
             // A restricted user keeps only brands whose IDs are in the user's BrandIDs. Adding -1
             // keeps the synthetic "All Brands" entry from being filtered out.
