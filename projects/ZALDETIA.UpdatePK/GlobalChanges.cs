@@ -36,7 +36,7 @@ namespace ZALDETIA.GlobalChanges
         /// (the configurator applies them when it next opens the line).
         /// </summary>
         public void GlobalChangesAfterEditWorkflowForNonAssessment(clsLineItemMaster line, List<UserConfigurationChange> changes, Form owner, out List<clsLineItemMaster> changedLines,
-            float customerDiscount, bool keepPrices, bool keepCustomerPrices)
+            float customerDiscount, bool keepPrices, bool keepCustomerPrices = false)
         {
             changedLines = new List<clsLineItemMaster>();
             List<clsLineItemMaster> candidates = GetCandidates(line);
