@@ -5,7 +5,7 @@ namespace WeltaRia
     /// <summary>
     /// The hooks a PK library overrides when the session builds more lines, copies a unit into
     /// mulling sites, takes a touch quote's takeoff after product selection or presets a
-    /// nomenclature's dimensions, or syncs one window set's answers
+    /// nomenclature's dimensions, or syncs one window set's answers (the sync runs the brand's window set set-up, PK 205)
     /// into another: the model lets no question differ between built lines and
     /// changes nothing more.
     /// </summary>
@@ -29,10 +29,12 @@ namespace WeltaRia
 
         public virtual void BeforeSyncWindowSetData(SyncWindowSetDataParameters Params)
         {
+            RunWindowsetInitialSetup("BeforeSyncWindowSetData", Params);
         }
 
         public virtual void AfterSyncWindowSetData(SyncWindowSetDataParameters Params)
         {
+            RunWindowsetInitialSetup("AfterSyncWindowSetData", Params);
         }
     }
 }

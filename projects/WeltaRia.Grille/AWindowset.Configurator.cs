@@ -88,11 +88,13 @@ namespace WeltaRia
             return string.Empty;
         }
 
-        /// <summary>After the set's layout changed, each window's grille pattern is laid out again.</summary>
+        /// <summary>After the set's layout changed, each window's grille pattern is laid out again, between the brand's window set set-up's (PK 205) hooks.</summary>
         public virtual void ApplyLayoutChangesWrap()
         {
+            LibraryObject?.RunWindowsetInitialSetup("BeforeWindowSetApplyLayoutChanges", this);
             foreach (AWindow window in Windows)
                 window.Grillepattern?.ApplyLayout();
+            LibraryObject?.RunWindowsetInitialSetup("AfterWindowSetApplyLayoutChanges", this);
         }
 
         /// <summary>

@@ -78,9 +78,11 @@ namespace WeltaRia
         {
         }
 
-        /// <summary>Sets up the window set's wrapping once it is loaded; a PK class adds its own.</summary>
+        /// <summary>Sets up the window set once it is loaded: the brand's window set set-up (PK 205) runs before and after; a PK class adds its own.</summary>
         public virtual void InitializeWrap()
         {
+            LibraryObject?.RunWindowsetInitialSetup("BeforeWindowSetInitialize", this);
+            LibraryObject?.RunWindowsetInitialSetup("AfterWindowSetInitialize", this);
         }
 
         public virtual AWindowset Clone()
