@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Xml;
 using TormeVex;
 using static WeltaRia.SerializationReader;
@@ -9,7 +10,7 @@ namespace WeltaRia
     {
         /// <summary>
         /// Reads back a window element as GetSerialization writes it: its kind, size, place and
-        /// flags, its mulls (from the set's mulls), question groups, dimensions and grid positions.
+        /// flags, its mulls (from the set's mulls), question groups, dimensions, grid positions and sub-units.
         /// </summary>
         internal void LoadSerialization(XmlNode node, MullList setMulls)
         {
@@ -87,6 +88,22 @@ namespace WeltaRia
                 ReadDimension(d, Dimensions, AnsweredBy.None);
             if (node["gridpositions"] != null)
                 GridPositions = ReadGridPositions(node);
+            // The sub-units saved inside the window (the group's subunits element repeats them): each the
+            // window's sub-unit of that ID, else the brand's of its WID through the data access, a plain one without.
+            foreach (XmlNode s in Items(node, "subunits", "window"))
+            {
+                Guid id = Id(s, "id", Guid.Empty);
+                AWindow subUnit = SubUnits.Cast<AWindow>().FirstOrDefault(x => x.ID == id);
+                if (subUnit == null)
+                {
+                    subUnit = (DataAccess as Data.IWindowDataAccess)?.GetWindow(Int(s, "wid", 0), ParentWindowset) as AWindow
+                        ?? new Window { LibraryObject = LibraryObject, ParadigmPlusAppConfig = ParadigmPlusAppConfig, DataAccess = DataAccess };
+                    SubUnits.Add(subUnit);
+                }
+                subUnit.ParentWindow = this;
+                subUnit.ParentWindowset = ParentWindowset;
+                ((Window)subUnit).LoadSerialization(s, setMulls);
+            }
         }
     }
 }

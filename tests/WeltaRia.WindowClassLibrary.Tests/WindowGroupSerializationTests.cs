@@ -76,6 +76,29 @@ namespace WeltaRia.WindowClassLibrary.Tests
         }
 
         [Fact]
+        public void ASavedGroupsSubUnitsLoadBackUnderTheirWindows()
+        {
+            WindowGroup group = MakeGroup(out Windowset set, out Mull mull);
+            AWindow unit = set.Windows[1];
+            Window sash = new Window { LibraryObject = m_oLibrary, ParadigmPlusAppConfig = m_oConfig, ParentWindowset = set, ParentWindow = unit, WID = 9, SubUnitName = "Sash", Width = 30f };
+            sash.QuestionGroups.Add(unit.QuestionGroups[0].Clone());
+            unit.SubUnits.Add(sash);
+            string xml = group.GetSerialization(false, false, 1, new PKSerializationParams());
+
+            WindowGroup loaded = new WindowGroup { LibraryObject = m_oLibrary, ParadigmPlusAppConfig = m_oConfig };
+            loaded.LoadSerialization(xml, false);
+
+            AWindow loadedUnit = loaded.WindowSets[0].Windows[1];
+            Assert.Empty(loaded.WindowSets[0].Windows[0].SubUnits);
+            AWindow loadedSash = Assert.Single(loadedUnit.SubUnits);
+            Assert.Equal(sash.ID, loadedSash.ID);
+            Assert.Equal("Sash", loadedSash.SubUnitName);
+            Assert.Same(loadedUnit, loadedSash.ParentWindow);
+            Assert.Equal(sash.QuestionGroups[0].Questions[0].CurrentAnswer.ID, loadedSash.QuestionGroups[0].Questions[0].CurrentAnswer.ID);
+            Assert.Equal(xml, loaded.GetSerialization(false, false, 1, new PKSerializationParams()));
+        }
+
+        [Fact]
         public void MovingTheMullRecomputesTheWindowWidths()
         {
             WindowGroup group = MakeGroup(out Windowset set, out Mull mull);
