@@ -5,7 +5,8 @@ namespace WeltaRia
 {
     /// <summary>
     /// The hooks a PK library overrides around the window classes' mulling and serialization
-    /// (part 112 calls them): the model itself changes and writes nothing more in them.
+    /// (part 112 calls them): the model itself changes and writes nothing more in them; a window's
+    /// PK serialization is the brand's window set set-up's (PK 205).
     /// </summary>
     public abstract partial class AVSALibrary
     {
@@ -24,7 +25,7 @@ namespace WeltaRia
 
         public virtual string GetWindowPKSerialization(AWindow window, XmlWriter XmlWriter, bool ForStandard, bool ForHashCode, PKSerializationParams SerParams)
         {
-            return string.Empty;
+            return RunWindowsetInitialSetup("GetWindowPKSerialization", window, XmlWriter, ForStandard, ForHashCode) as string ?? string.Empty;
         }
 
         public virtual string GetWindowsetPKSerialization(AWindowset windowset, XmlWriter XmlWriter, bool ForStandard, bool ForHashCode, PKSerializationParams SerParams)

@@ -88,6 +88,7 @@ namespace WeltaRia
                 ReadDimension(d, Dimensions, AnsweredBy.None);
             if (node["gridpositions"] != null)
                 GridPositions = ReadGridPositions(node);
+            LibraryObject?.RunWindowsetInitialSetup("LoadWindowPKSerialization", this, node);
             // The sub-units saved inside the window (the group's subunits element repeats them): each the
             // window's sub-unit of that ID, else the brand's of its WID through the data access, a plain one without.
             foreach (XmlNode s in Items(node, "subunits", "window"))

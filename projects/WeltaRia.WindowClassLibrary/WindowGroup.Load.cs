@@ -92,6 +92,7 @@ namespace WeltaRia
                     }
                 }
             }
+            LibraryObject?.RunWindowsetInitialSetup("LoadWindowGroupPKSerialization", this, root);
             WindowClassLibTraceHelper.EndDebugTrace(this);
             return writeMessagesNode ? "<messages />" : string.Empty;
         }

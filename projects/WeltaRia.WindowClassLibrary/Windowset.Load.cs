@@ -97,6 +97,7 @@ namespace WeltaRia
                 window.ParentWindowset = this;
                 ((Window)window).LoadSerialization(w, mulls);
             }
+            LibraryObject?.RunWindowsetInitialSetup("LoadWindowsetPKSerialization", this, node);
             bLoadingWindowset = false;
         }
 

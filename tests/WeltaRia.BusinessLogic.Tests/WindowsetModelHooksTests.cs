@@ -93,6 +93,21 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.False(target.GrowSize || target.KeepGrowVisible);
         }
 
+        [Fact]
+        public void ADividedHeadUnitSavedThroughTheModelCarriesTheBrandsStickyHeight()
+        {
+            var library = Library(BuildOutput);
+            var config = new ParadigmPlusAppConfig(string.Empty, Path.GetTempPath());
+            var group = new WindowGroup { LibraryObject = library, ParadigmPlusAppConfig = config };
+            var set = new Windowset { Name = "Picture", DisplayName = "Picture", SeriesName = "S100", LibraryObject = library, ParadigmPlusAppConfig = config, ParentWindowGroup = group };
+            set.Windows.Add(new Window { LibraryObject = library, ParadigmPlusAppConfig = config, ParentWindowset = set, SubUnitType = SubUnitTypes.None, ProductConfiguration = ProductConfigurations.DividedHead, StickyHeight = true });
+            group.WindowSets.Add(set);
+
+            string xml = group.GetSerialization(false, false, 1, new WeltaRia.WebServicesCommon.PKSerializationParams());
+
+            Assert.Contains("<stickyheight>True</stickyheight>", xml);
+        }
+
         private static GrilleBar Bar(float x1, float y1, float x2, float y2)
         {
             var bar = new GrilleBar(GrilleBarTypes.FullBar) { DrawStartX = x1, DrawStartY = y1, DrawEndX = x2, DrawEndY = y2 };
