@@ -76,7 +76,8 @@ namespace TormeVex
     {
         Copy = 0,
         Paste = 1,
-        InsertCopiedRows = 2
+        InsertCopiedRows = 2,
+        MultipleCellPaste = 3
     }
 
     /// <summary>

@@ -1361,7 +1361,7 @@ namespace WeltaRiaEditor
 
             // Verify group has a limited name length
             if (group.Name.Length > m_iGroupNameMaxLength)
-                return string.Format(TemplatesLogicCore.Strings.TheNameIsTooLong, m_iGroupNameMaxLength);
+                return string.Format(TemplatesLogicCore.Strings.TheNameIsTooLong, "call size group", m_iGroupNameMaxLength, group.Name.Length);
 
             // Verify group is unique
             foreach (WindowCallSizeGroup search in m_oCSGroupList)

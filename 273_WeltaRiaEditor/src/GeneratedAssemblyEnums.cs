@@ -1551,6 +1551,7 @@ namespace WeltaRiaEditor
         SeriesCode = Series,
         SubunitType = SubUnitType,
         NoTemplate = NotSpecified,
+        WindowType = Shape,
     }
     
     /// <summary>

@@ -9,6 +9,10 @@ namespace TormeVex
     /// </summary>
     public class GridCopyPasteEventArgs : EventArgs
     {
+        public GridCopyPasteEventArgs()
+        {
+        }
+
         public GridCopyPasteEventArgs(object gridControl, GridControlTypes gridControlType, GridCopyPasteFunctionTypes funtionType)
         {
             this.GridControl = gridControl;
@@ -16,8 +20,8 @@ namespace TormeVex
             this.FuntionType = funtionType;
         }
 
-        public object GridControl { get; private set; }
-        public GridControlTypes GridControlType { get; private set; }
-        public GridCopyPasteFunctionTypes FuntionType { get; private set; }
+        public object GridControl { get; set; }
+        public GridControlTypes GridControlType { get; set; }
+        public GridCopyPasteFunctionTypes FuntionType { get; set; }
     }
 }

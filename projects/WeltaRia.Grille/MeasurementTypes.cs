@@ -101,5 +101,7 @@ namespace WeltaRia
         SingleUnitMeasurement,
         Height_Dim,
         Width_Dim,
+        WindowRadius,
+        WindowShortSide,
     }
 }

@@ -551,7 +551,7 @@ namespace WeltaRiaEditor
         private void mnuTempaltesLimitations_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTemplatesDefintions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTemplatesDimensionCallSizeGridHeaders_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuTemplatesDimensionCallSizeGroups_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesDimensionCallSizeGroups_Click(object sender, EventArgs e) { ShowScreen(() => new FormCallSizeGroups(AppObject, false)); }
         private void mnuTemplatesEntryDoorGlassDefinitions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTemplatesEntryDoorGroups_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTemplatesEntryDoorOffsets_Click(object sender, EventArgs e)

@@ -146,7 +146,7 @@ namespace WeltaRiaEditor.Program.Tests
             FormMain form = OpenInMemory(editor);
             ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
             var opened = new List<string>();
-            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "mnuChangeControlComments", "mnuViewChangesHistory" })
+            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "mnuChangeControlComments", "mnuViewChangesHistory" })
                 MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f =>
                 {
                     opened.Add(f.GetType().Name);
@@ -158,7 +158,7 @@ namespace WeltaRiaEditor.Program.Tests
                     ((Button)f.Controls.Find("btnSave", true)[0]).PerformClick();
                     return DialogResult.OK;
                 });
-            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "FormChangeControlComments", "FormChangeControlViewHistory" }, opened);
+            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "FormChangeControlComments", "FormChangeControlViewHistory" }, opened);
             Assert.Equal(new object[] { "P7", "Grille apps" }, dataAccess.Calls.Last(c => c.MethodName == "SaveChangeControlComment").Args.Skip(3).ToArray());
             // The in-memory app object has no preferences to save when FormMain closes.
             EditorField.SetValue(form, null);

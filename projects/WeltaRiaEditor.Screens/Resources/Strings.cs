@@ -60,5 +60,37 @@ namespace WeltaRiaEditor
         internal static string MakeASelectionOrCancel { get { return Get("MakeASelectionOrCancel"); } }
         internal static string SelectionRequired { get { return Get("SelectionRequired"); } }
         internal static string SingleWindowset { get { return Get("SingleWindowset"); } }
+        internal static string CallSizeGroupLevelWindow { get { return Get("CallSizeGroupLevelWindow"); } }
+        internal static string CallSizeGroupLevelWindowset { get { return Get("CallSizeGroupLevelWindowset"); } }
+        internal static string CallSizeHeightTypeShortSide { get { return Get("CallSizeHeightTypeShortSide"); } }
+        internal static string CallSizeHeightTypeFrameHeight { get { return Get("CallSizeHeightTypeFrameHeight"); } }
+        internal static string CallSizeConfirmRemoveNamedHeight { get { return Get("CallSizeConfirmRemoveNamedHeight"); } }
+        internal static string CallSizeConfirmRemoveUnnamedHeight { get { return Get("CallSizeConfirmRemoveUnnamedHeight"); } }
+        internal static string CallSizeConfirmRemoveHeightNote { get { return Get("CallSizeConfirmRemoveHeightNote"); } }
+        internal static string CallSizeConfirmRemoveNamedWidth { get { return Get("CallSizeConfirmRemoveNamedWidth"); } }
+        internal static string CallSizeConfirmRemoveUnnamedWidth { get { return Get("CallSizeConfirmRemoveUnnamedWidth"); } }
+        internal static string CallSizeConfirmRemoveWidthNote { get { return Get("CallSizeConfirmRemoveWidthNote"); } }
+        internal static string CallSizeHeaderCaseNumber { get { return Get("CallSizeHeaderCaseNumber"); } }
+        internal static string CallSizeHeaderCallWidth { get { return Get("CallSizeHeaderCallWidth"); } }
+        internal static string CallSizeHeaderFrameWidth { get { return Get("CallSizeHeaderFrameWidth"); } }
+        internal static string CallSizeHeaderFrameRadius { get { return Get("CallSizeHeaderFrameRadius"); } }
+        internal static string CallSizeHeaderCallHeight { get { return Get("CallSizeHeaderCallHeight"); } }
+        internal static string CallSizeDuplicateGroupName { get { return Get("CallSizeDuplicateGroupName"); } }
+        internal static string CallSizeMissingWindowDimensions { get { return Get("CallSizeMissingWindowDimensions"); } }
+        internal static string CallSizeMissingWindowsetDimensions { get { return Get("CallSizeMissingWindowsetDimensions"); } }
+        internal static string CallSizeNoCase { get { return Get("CallSizeNoCase"); } }
+        internal static string CallSizeCaseIncomplete { get { return Get("CallSizeCaseIncomplete"); } }
+        internal static string CallSizeCaseDuplicateWithinGroup { get { return Get("CallSizeCaseDuplicateWithinGroup"); } }
+        internal static string CallSizeCaseDuplicateAcrossGroups { get { return Get("CallSizeCaseDuplicateAcrossGroups"); } }
+        internal static string CallSizeCasesDoNotAllowShortSide { get { return Get("CallSizeCasesDoNotAllowShortSide"); } }
+        internal static string CallSizeCasesDoNotAllowRadius { get { return Get("CallSizeCasesDoNotAllowRadius"); } }
+        internal static string CallSizeNoWidth { get { return Get("CallSizeNoWidth"); } }
+        internal static string CallSizeNoHeight { get { return Get("CallSizeNoHeight"); } }
+        internal static string CallSizeAnswerNotANumber { get { return Get("CallSizeAnswerNotANumber"); } }
+        internal static string CallSizeAnswerMissingName { get { return Get("CallSizeAnswerMissingName"); } }
+        internal static string CallSizeAnswerNameTooLong { get { return Get("CallSizeAnswerNameTooLong"); } }
+        internal static string CallSizeDuplicateWidth { get { return Get("CallSizeDuplicateWidth"); } }
+        internal static string CallSizeDuplicateHeight { get { return Get("CallSizeDuplicateHeight"); } }
+        internal static string CallSizeNotAssigned { get { return Get("CallSizeNotAssigned"); } }
     }
 }
