@@ -41,6 +41,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "DiscountCodesVisible": DiscountCodesVisible = bValue; break;
                 case "ShowPricingTabOnPreferencesForm": ShowPricingTabOnPreferencesForm = bValue; break;
                 case "ShowBuildMore": ShowBuildMore = bValue; break;
+                default: ProcessFavoritesSetting(Name, sValue, bValue); break;
             }
         }
     }

@@ -9,7 +9,7 @@ using ZALDETIA.HelperClasses;
 namespace ZALDETIA.UpdatePK
 {
     /// <summary>Update PK: lines run again through their configurators with the latest product knowledge (166, 069).</summary>
-    public static class UpdatePKStatic
+    public static partial class UpdatePKStatic
     {
         /// <summary>
         /// Updates the quote's lines whose IDs are listed (all when the list is null) and puts the
