@@ -29,7 +29,7 @@ namespace ZALDETIA.LocalDataAccess
             cUsersToClientsTable,
             cPOHeaderStatusCodesTable,
             cBrandsTable,
-            cPricingProfilesTable
+            cPricingProfilesTable, cFavoritesTable
         };
 
         private const string cMessageColumns = "MessageID, UserID, MessageName, MessageText, MessageDate, BackGroundProcessing, DisplayMessageToUser, ProcessingFinished, MessageRead, ErrorOccurred, ErrorMessage, ReasonCode";

@@ -1,0 +1,12 @@
+using System;
+using System.Collections.Generic;
+using TormeVex;
+
+namespace ZALDETIA.IDataAccess
+{
+    /// <summary>What 163's favorites window asks of the quote store: the brands a user may configure for a client.</summary>
+    public partial interface IDataAccess
+    {
+        List<int> GetBrandsAllowed(BrandFilterType BrandFilter, Guid UserID, Guid? ClientID, bool ActiveBrandsOnly);
+    }
+}
