@@ -144,6 +144,7 @@ namespace ZALDETIA.SchedulerNET
         CreditMemo = 8,
         Credit = CreditMemo,
         Creditmemo = CreditMemo,
+        SHIPPING = Shippping,
     }
 
     public enum DataDefinitionRecordPattern
@@ -178,6 +179,9 @@ namespace ZALDETIA.SchedulerNET
         ShippingMethod = 8,
         InvoicedDate = 9,
         SystemDate = 10,
+        CustomerRequestDate = 11,
+        ActualShipDates = ActualShipDate,
+        ShippingMethods = ShippingMethod,
     }
 
     public enum FilterWorkOrder
@@ -489,6 +493,7 @@ namespace ZALDETIA.SchedulerNET
         WorkOrderManagementCutListReport = CutList,
         PackingSlipReport = PackingSlip,
         AutoGenerateInterCompanyPurchaseOrders = 50,
+        ViewOrders = ManageOrder,
     }
 
     /// <summary>

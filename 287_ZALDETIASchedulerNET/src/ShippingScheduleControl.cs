@@ -197,7 +197,7 @@ namespace ZALDETIA.SchedulerNET
 			string sAssemblyLocation = typeof(ShippingScheduleControl).Assembly.Location;
 			// The preference file sits in the folder of this assembly, not the working directory,
 			// so the remembered view follows the installed program.
-			m_sPreferenceFile = sAssemblyLocation.Substring(0, sAssemblyLocation.LastIndexOf("\\")) + "\\" + PREFERENCE_FILE_NAME;
+			m_sPreferenceFile = Path.Combine(Path.GetDirectoryName(sAssemblyLocation), PREFERENCE_FILE_NAME);
 
 			LoadPreferences();
 

@@ -234,7 +234,9 @@ namespace ZALDETIA.View
         View = 0,
         Data = 1,
         Both = 2,
-        ScheduleView
+        ScheduleView,
+        NONE,
+        Orders,
     }
 
     /// <summary>
@@ -449,6 +451,9 @@ namespace ZALDETIA.View
         Others = 9,
         None = -1,
         Default = 10,
+        SchedulerView = 11,
+        ALL = 12,
+        PRIVATE = 13,
     }
 
     /// <summary>

@@ -89,6 +89,16 @@ namespace ZALDETIA.SchedulerNET
                     return form;
                 }
             });
+            AddScreen("Shipping", "Shipping Schedule", () =>
+            {
+                // 287's form changes dates and methods only for a host that hands it 153's work order manager's handlers.
+                WorkOrderManager manager = new WorkOrderManager(m_oDataAccess, m_oConfig);
+                FormShippingSchedule form = new FormShippingSchedule(m_oDataAccess, m_oConfig, m_oAppObject);
+                form.ChangeShipDate += manager.ChangeShipDate;
+                form.ChangeShipMethod += manager.ChangeShipMethod;
+                form.Initialize();
+                return form;
+            });
             AddScreen("Setup", "Rework Codes", () => { FormAddEditReworkCodes form = new FormAddEditReworkCodes(); form.Initialize(m_oDataAccess, ReworkCodeSelectEditControl.ReworkCodeEditMode.Edit); return form; });
             AddScreen("Setup", "Back Order Reasons", () => { FormAddEditBackOrderReasons form = new FormAddEditBackOrderReasons(); form.Initialize(m_oDataAccess, BackOrderReasonSelectEditControl.BackOrderReasonEditMode.Edit); return form; });
             AddScreen("Reports", "Status Report", () => new FormStatusReport(m_oDataAccess, m_oAppObject.User));

@@ -15,6 +15,11 @@ namespace TormeVex
         private readonly SortOrder m_eOrder;
         private readonly Type m_oType;
 
+        public ListViewItemComparer(int Column, SortOrder Order)
+            : this(Column, Order, typeof(string))
+        {
+        }
+
         public ListViewItemComparer(int Column, SortOrder Order, Type ColumnType)
         {
             m_iColumn = Column;

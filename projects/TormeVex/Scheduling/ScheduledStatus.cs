@@ -31,6 +31,11 @@ namespace TormeVex.Scheduling
         None,
         UnScheduled,
         Released,
-        Arrived
+        Arrived,
+        // 287's shipping schedule names these four so.
+        NotStarted = Open,
+        OnHold = Hold,
+        InProcess = InProgress,
+        Finished = Complete
     }
 }

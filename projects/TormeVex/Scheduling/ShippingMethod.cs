@@ -20,5 +20,11 @@ namespace TormeVex.Scheduling
         public FOB DefaultFOB { get; set; }
         public FOB ShippingAddressDefaultFOB { get; set; }
 
+        /// <summary>153's work order manager reads the chosen method as its name.</summary>
+        public static implicit operator string(ShippingMethod Method)
+        {
+            return Method == null ? null : Method.Name;
+        }
+
     }
 }

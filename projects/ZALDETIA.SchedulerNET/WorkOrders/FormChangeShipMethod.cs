@@ -17,7 +17,8 @@ namespace ZALDETIA.SchedulerNET
             MinimizeBox = MaximizeBox = ShowInTaskbar = false;
             ClientSize = new Size(342, 80);
             foreach (ShippingMethod method in DataAccess.GetShippingMethods())
-                cboMethod.Items.Add(method.Name);
+                cboMethod.Items.Add(method);
+            cboMethod.DisplayMember = "Name";
             Button btnOK = new Button { Name = "btnOK", Text = "OK", DialogResult = DialogResult.OK, Location = new Point(174, 45) };
             Button btnCancel = new Button { Name = "btnCancel", Text = "Cancel", DialogResult = DialogResult.Cancel, Location = new Point(255, 45) };
             Controls.AddRange(new Control[] { lblMethod, cboMethod, btnOK, btnCancel });
@@ -37,10 +38,10 @@ namespace ZALDETIA.SchedulerNET
             set { Text = value; }
         }
 
-        /// <summary>The name of the method chosen; null when none is.</summary>
-        public string ShippingMethod
+        /// <summary>The method chosen (153 reads its name); null when none is.</summary>
+        public ShippingMethod ShippingMethod
         {
-            get { return (string)cboMethod.SelectedItem; }
+            get { return (ShippingMethod)cboMethod.SelectedItem; }
         }
     }
 }

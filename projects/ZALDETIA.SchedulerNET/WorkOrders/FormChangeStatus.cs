@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Drawing;
 using System.Windows.Forms;
 using TormeVex.Scheduling;
@@ -23,7 +24,7 @@ namespace ZALDETIA.SchedulerNET
             StartPosition = FormStartPosition.CenterParent;
             MinimizeBox = MaximizeBox = ShowInTaskbar = false;
             ClientSize = new Size(312, 105);
-            foreach (ScheduledStatus status in Enum.GetValues(typeof(ScheduledStatus)))
+            foreach (ScheduledStatus status in Enum.GetValues(typeof(ScheduledStatus)).Cast<ScheduledStatus>().Distinct())
                 cboStatus.Items.Add(status);
             cboStatus.SelectedIndex = 0;
             Button btnOK = new Button { Name = "btnOK", Text = "OK", DialogResult = DialogResult.OK, Location = new Point(144, 70) };

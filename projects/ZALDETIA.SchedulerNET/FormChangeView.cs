@@ -1,0 +1,39 @@
+using System.Collections;
+using System.Drawing;
+using System.Windows.Forms;
+using ZALDETIA.View;
+
+namespace ZALDETIA.SchedulerNET
+{
+    /// <summary>The view chooser of the shipping schedule, which no part holds: one of the views handed in, by name.</summary>
+    public class FormChangeView : Form
+    {
+        private readonly ListBox lstViews = new ListBox { Name = "lstViews", Location = new Point(12, 12), Size = new Size(260, 200), DisplayMember = "Name" };
+
+        public FormChangeView(ArrayList Views)
+        {
+            FormBorderStyle = FormBorderStyle.FixedDialog;
+            StartPosition = FormStartPosition.CenterParent;
+            MinimizeBox = MaximizeBox = ShowInTaskbar = false;
+            ClientSize = new Size(284, 255);
+            lstViews.Items.AddRange(Views.ToArray());
+            Button btnOK = new Button { Name = "btnOK", Text = "OK", DialogResult = DialogResult.OK, Location = new Point(116, 222) };
+            Button btnCancel = new Button { Name = "btnCancel", Text = "Cancel", DialogResult = DialogResult.Cancel, Location = new Point(197, 222) };
+            Controls.AddRange(new Control[] { lstViews, btnOK, btnCancel });
+            AcceptButton = btnOK;
+            CancelButton = btnCancel;
+        }
+
+        /// <summary>The view chosen; set, it selects the listed view of the same name.</summary>
+        public IView SelectedView
+        {
+            get { return (IView)lstViews.SelectedItem; }
+            set
+            {
+                for (int i = 0; i < lstViews.Items.Count; i++)
+                    if (value != null && ((IView)lstViews.Items[i]).Name == value.Name)
+                        lstViews.SelectedIndex = i;
+            }
+        }
+    }
+}
