@@ -462,7 +462,7 @@ namespace WeltaRiaEditor
                 }
                 else
                 {
-                    using (ErrorHandler xHandler = new ErrorHandler(ex))
+                    using (var xHandler = new ZALDETIA.Errorhandler.ErrorHandler(ex))
                     {
                         xHandler.ShowDialog();
                     }
@@ -508,7 +508,8 @@ namespace WeltaRiaEditor
             // With no current cell, row 0 is assumed. When the insert reports the same row or a
             // negative index, the current cell is left where it is.
             int oldRow = this.dataGridAttributeRecords.CurrentCell == null ? 0 : this.dataGridAttributeRecords.CurrentCell.RowIndex;
-            int rIndex = DataGridViewHelper.InsertRow(this.dataGridAttributeRecords);
+            DataGridViewHelper.InsertRow(this.dataGridAttributeRecords);
+            int rIndex = this.dataGridAttributeRecords.CurrentCell.RowIndex;
             if (oldRow != rIndex && rIndex >= 0)
             {
                 DataGridViewColumn firstVisibleColumn = this.dataGridAttributeRecords.Columns.GetFirstColumn(DataGridViewElementStates.Visible);

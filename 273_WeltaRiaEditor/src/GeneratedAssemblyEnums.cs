@@ -127,6 +127,11 @@ namespace WeltaRiaEditor
         DimAttribute,
         Dimensional,
         NonDim,
+        Model,
+        Size,
+        ModelMove,
+        Option,
+        EditorAttribute,
     }
     
     public enum PricingVariableDimensions {

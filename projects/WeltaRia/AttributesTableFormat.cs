@@ -15,5 +15,8 @@ namespace WeltaRia
         NTable,
         Standard,
         TraditionalTable,
+        Simple,
+        VerticalList,
+        HorizontalTable,
     }
 }

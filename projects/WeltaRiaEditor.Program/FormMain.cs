@@ -431,9 +431,9 @@ namespace WeltaRiaEditor
         private void menuItemPartsTreeMapping_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemPKLibrary_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemPriceBooks_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void menuItemPricingAttributes_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void menuItemPricingDimensions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void menuItemPricingNonDimensions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void menuItemPricingAttributes_Click(object sender, EventArgs e) { ShowScreen(() => new PricingByGroup(AppObject, PricingType.Attribute)); }
+        private void menuItemPricingDimensions_Click(object sender, EventArgs e) { ShowScreen(() => new PricingByGroup(AppObject, PricingType.Dimension)); }
+        private void menuItemPricingNonDimensions_Click(object sender, EventArgs e) { ShowScreen(() => new PricingByGroup(AppObject, PricingType.NonDimension)); }
         private void menuItemQuestionGroup_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemQuickCodes_Click(object sender, EventArgs e) { ShowScreen(() => new QuickCode(AppObject, Icon)); }
         private void menuItemRebuildPartTree_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
@@ -503,7 +503,7 @@ namespace WeltaRiaEditor
         private void miRunEDMLDesigner_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void miRunTestHarness_Click(object sender, EventArgs e) { RunTool("PKTestHarness.exe"); }
         private void mmuSimpleDrawingRules_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuAttributes_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuAttributes_Click(object sender, EventArgs e) { ShowScreen(() => new PricingByGroup(AppObject, PricingType.EditorAttribute)); }
         private void mnuBrands_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuChangeControlComments_Click(object sender, EventArgs e)
         {
@@ -517,7 +517,7 @@ namespace WeltaRiaEditor
         private void mnuClientDiscounts_Click(object sender, EventArgs e) { ShowScreen(() => new Discounts(AppObject)); }
         private void mnuCommon_Click(object sender, EventArgs e) { ShowScreen(() => new frmCommon(AppObject, AppObject.UserID, AppObject.SourceCodeHelper)); }
         private void mnuConformanceTemplates_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuDimensionAttributes_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuDimensionAttributes_Click(object sender, EventArgs e) { ShowScreen(() => new PricingByGroup(AppObject, PricingType.DimensionAttribute)); }
         private void mnuDrawingParameterLookups_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuEDIIntegration_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuEditDiscounts_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }

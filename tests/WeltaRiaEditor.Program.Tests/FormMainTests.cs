@@ -148,7 +148,7 @@ namespace WeltaRiaEditor.Program.Tests
             FormMain form = OpenInMemory(editor);
             ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
             var opened = new List<string>();
-            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "mnuChangeControlComments", "mnuViewChangesHistory", "mnuPricingProfilesManagement" })
+            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "mnuChangeControlComments", "mnuViewChangesHistory", "menuItemPricingAttributes", "mnuPricingProfilesManagement" })
                 MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f =>
                 {
                     opened.Add(f.GetType().Name);
@@ -160,7 +160,7 @@ namespace WeltaRiaEditor.Program.Tests
                     ((Button)f.Controls.Find("btnSave", true)[0]).PerformClick();
                     return DialogResult.OK;
                 });
-            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "FormChangeControlComments", "FormChangeControlViewHistory", "FormPricingProfileManagement" }, opened);
+            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "FormChangeControlComments", "FormChangeControlViewHistory", "PricingByGroup", "FormPricingProfileManagement" }, opened);
             Assert.Equal(new object[] { "P7", "Grille apps" }, dataAccess.Calls.Last(c => c.MethodName == "SaveChangeControlComment").Args.Skip(3).ToArray());
             // The in-memory app object has no preferences to save when FormMain closes.
             EditorField.SetValue(form, null);

@@ -108,5 +108,24 @@ namespace WeltaRiaEditor
         internal static string CallSizeDuplicateWidth { get { return Get("CallSizeDuplicateWidth"); } }
         internal static string CallSizeDuplicateHeight { get { return Get("CallSizeDuplicateHeight"); } }
         internal static string CallSizeNotAssigned { get { return Get("CallSizeNotAssigned"); } }
+        internal static string EditorPricingAttributesByGroup { get { return Get("EditorPricingAttributesByGroup"); } }
+        internal static string EditorPricingDimensionsByGroup { get { return Get("EditorPricingDimensionsByGroup"); } }
+        internal static string EditorPricingNonDimensionsByGroup { get { return Get("EditorPricingNonDimensionsByGroup"); } }
+        internal static string EditorAttributesByGroup { get { return Get("EditorAttributesByGroup"); } }
+        internal static string EditorDimensionAttributesByGroup { get { return Get("EditorDimensionAttributesByGroup"); } }
+        internal static string AddTable { get { return Get("AddTable"); } }
+        internal static string EditTable { get { return Get("EditTable"); } }
+        internal static string PriceIsRequiredPleaseMakeSureRowsHavePrice { get { return Get("PriceIsRequiredPleaseMakeSureRowsHavePrice"); } }
+        internal static string WidthIsRequiredPleaseMakeSureRowsHaveWidth { get { return Get("WidthIsRequiredPleaseMakeSureRowsHaveWidth"); } }
+        internal static string HeightIsRequiredPleaseMakeSureRowsHaveHeight { get { return Get("HeightIsRequiredPleaseMakeSureRowsHaveHeight"); } }
+        internal static string TextInColumnIsTooLongForAtLeastOneRowPleaseEnterAtMostCharacters { get { return Get("TextInColumnIsTooLongForAtLeastOneRowPleaseEnterAtMostCharacters"); } }
+        internal static string DataValidation { get { return Get("DataValidation"); } }
+        internal static string AttributesCannotHaveNullValuesPleaseMakeSureTheyHaveValues { get { return Get("AttributesCannotHaveNullValuesPleaseMakeSureTheyHaveValues"); } }
+        internal static string PleaseEnterValidDateForEffectiveDate { get { return Get("PleaseEnterValidDateForEffectiveDate"); } }
+        internal static string PleaseEnterValidNumberForPrice { get { return Get("PleaseEnterValidNumberForPrice"); } }
+        internal static string PleaseEnterValidIntegerForPriceBook { get { return Get("PleaseEnterValidIntegerForPriceBook"); } }
+        internal static string PleaseEnterValidNumberForWidth { get { return Get("PleaseEnterValidNumberForWidth"); } }
+        internal static string PleaseEnterValidNumberForHeight { get { return Get("PleaseEnterValidNumberForHeight"); } }
+        internal static string ChangingToNewFormatWillWipeOutAnyDescriptionsAndEffectiveDates { get { return Get("ChangingToNewFormatWillWipeOutAnyDescriptionsAndEffectiveDates"); } }
     }
 }
