@@ -148,10 +148,26 @@ namespace WeltaRiaEditor.Program.Tests
             FormMain form = OpenInMemory(editor);
             ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
             var opened = new List<string>();
-            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "mnuChangeControlComments", "mnuViewChangesHistory", "menuItemPricingAttributes", "mnuPricingProfilesManagement" })
+            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "menuItemPricingAttributes", "mnuChangeControlComments", "mnuViewChangesHistory", "mnuPricingProfilesManagement" })
                 MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f =>
                 {
                     opened.Add(f.GetType().Name);
+                    // Pricing Attributes' Add opens a new table, saved once it has a name.
+                    if (f is PricingByGroup)
+                    {
+                        f.BeginInvoke((Action)(() =>
+                        {
+                            ((ToolStrip)f.Controls.Find("toolStripMain", true)[0]).Items["toolStripButtonAdd"].PerformClick();
+                            f.DialogResult = DialogResult.Cancel;
+                        }));
+                        return DialogResult.None;
+                    }
+                    if (f is PricingCodes)
+                    {
+                        f.Controls.Find("textBoxName", true)[0].Text = "Colors";
+                        ((Button)f.Controls.Find("butOK", true)[0]).PerformClick();
+                        return f.DialogResult;
+                    }
                     // The comments form closes only once its project and comment are saved.
                     if (!(f is WeltaRiaEditor.RuleBuilder.UI.Forms.FormChangeControlComments))
                         return DialogResult.Cancel;
@@ -160,7 +176,9 @@ namespace WeltaRiaEditor.Program.Tests
                     ((Button)f.Controls.Find("btnSave", true)[0]).PerformClick();
                     return DialogResult.OK;
                 });
-            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "FormChangeControlComments", "FormChangeControlViewHistory", "PricingByGroup", "FormPricingProfileManagement" }, opened);
+            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "PricingByGroup", "PricingCodes", "FormChangeControlComments", "FormChangeControlViewHistory", "FormPricingProfileManagement" }, opened);
+            Assert.Equal("Colors", ((AttributesGroup)dataAccess.Calls.Single(c => c.MethodName == "SaveAttributeGroup").Args[0]).Name);
+            Assert.Contains(dataAccess.Calls, c => c.MethodName == "UpdateAttributeRecords");
             Assert.Equal(new object[] { "P7", "Grille apps" }, dataAccess.Calls.Last(c => c.MethodName == "SaveChangeControlComment").Args.Skip(3).ToArray());
             // The in-memory app object has no preferences to save when FormMain closes.
             EditorField.SetValue(form, null);
