@@ -1,0 +1,6 @@
+''' <summary>
+''' The plug-ins' prompt, which no part holds: Yes sends the order to the vendor, No sends nothing,
+''' Cancel stops. Each button closes the dialog with its answer.
+''' </summary>
+Public Class frmPopUp
+End Class
