@@ -1,9 +1,5 @@
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Reflection
-Imports System.Text
-Imports System.Threading
 Imports BrateZo
 Imports Xunit
 Imports ZALDETIA.SchedulerNET
@@ -82,7 +78,6 @@ Public Class PurchaseOrderFileTests
 
         Using server As New FtpReceiver(FtpPort)
             FTPFile("11710", sArchiveFileName, sVendorFileName, False)
-            Thread.Sleep(200)
             Assert.Equal("<Recordset />", server.Received("/in/PO4512.xml"))
         End Using
     End Sub
