@@ -53,7 +53,7 @@ namespace RunUnitTestTemplate
                 oApplicationObject = new clsApplicationObject(configuratorPath);
                 oApplicationObject.RunningFromTestHarness = true;
                 // for v6.4 and higher,get configurator id from dev box
-                oApplicationObject.VersionIDNoAppDomain = oApplicationObject.LocalDataAccess.GetNewestVersion(oApplicationObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.Paradigm), true, false).Version;
+                oApplicationObject.VersionIDNoAppDomain = oApplicationObject.LocalDataAccess.GetNewestVersion(oApplicationObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.PK), true, false).Version;
                 oApplicationObject.CreateRemoteDataAccessSQL(true);
 
                 string unitTestTemplateIDString = string.Empty;
@@ -183,7 +183,7 @@ namespace RunUnitTestTemplate
                 // Remove any conformance rules that don't exist anymore from the unit test template
                 if (oUnitTestTemplate.ConformanceRules.Count > 0)
                 {
-                    PKConformanceRuleList conformanceRules = oApplicationObject.RemoteDataAccessSQL.GetPKConformanceRules(true, AvailableRuleContexts.UnitTest);
+                    PKConformanceRuleList conformanceRules = oApplicationObject.RemoteDataAccessSQL.GetPKConformanceRules(true, AvailableRuleContexts.UnitTestRules);
 
                     for (int i = 0; i < oUnitTestTemplate.ConformanceRules.Count; i++)
                     {
@@ -224,7 +224,7 @@ namespace RunUnitTestTemplate
 
                 using (SqlConnection oConnection = oEditorAppObject.GetOpenMainPPConnection())
                 {
-                    oBrands = BrandsHelper.GetBrands(oConnection, BrandStatus.Active, false);
+                    oBrands = BrandsHelper.GetBrands(oConnection, BrandStatus.Active, null, false);
                 }
                 Brand oBrand = null;
 
@@ -277,7 +277,7 @@ namespace RunUnitTestTemplate
 
                 switch (oEditorAppObject.DataAccess.StandardPKType)
                 {
-                    case StandardPKTypes.ParadigmPlusVB:
+                    case StandardPKTypes.Full:
                         validationOptions.GenerateWindowGrilleQADefaults = true;
                         validationOptions.GenerateWindowGrilleQAFilters = true;
                         validationOptions.GeneratePKLibrary120Scripts = true;
@@ -293,13 +293,13 @@ namespace RunUnitTestTemplate
                         }
 
                         break;
-                    case StandardPKTypes.Pricing:
+                    case StandardPKTypes.PricingOnly:
                         validationOptions.GenerateAllPricing = true;
                         break;
-                    case StandardPKTypes.BOM:
+                    case StandardPKTypes.BOMOnly:
                         validationOptions.GenerateAllBOM = true;
                         break;
-                    case StandardPKTypes.PricingAndBOM:
+                    case StandardPKTypes.BOMAndPricingOnly:
                         validationOptions.GenerateAllPricing = true;
                         validationOptions.GenerateAllBOM = true;
                         break;
@@ -396,7 +396,7 @@ namespace RunUnitTestTemplate
                 oCompilePKOptions.CompileWrapping = true;
                 oCompilePKOptions.IncludeTranslations = oEditorAppObject.Config.EnableTranslator;
                 oCompilePKOptions.InjectDBData = true;
-                oCompilePKOptions.SourceCodeLocation = SourceCodeLocation.Disk;
+                oCompilePKOptions.SourceCodeLocation = SourceCodeLocation.FromFile;
                 CompileVBNETPK oCompilePK = null;
 
                 bool compilePKResult = true;
@@ -554,7 +554,7 @@ namespace RunUnitTestTemplate
                 // type, whatever is stored in the template.
                 oUnitTestTemplate.Remote = false;
                 oUnitTestTemplate.CompiledPKDLLType = CompiledPKDLLTypes.Debug;
-                oUnitTestTemplate.DataAccessType = LocalDataAccessTypes.MSAccess;
+                oUnitTestTemplate.DataAccessType = LocalDataAccessTypes.OLEDB;
                 oUnitTestTemplate.UserClientQuote = new PreloadedUserClientQuote();
                 // Today's date is passed to the preloaded user, client and quote data, so
                 // date-dependent pricing reflects the day of the run.
@@ -815,13 +815,13 @@ namespace RunUnitTestTemplate
         /// </summary>
         private static bool CreateLocalDatabase(EditorAppObject oEditorAppObject, string DevDatabaseConnectionString, PublishNewVersion PublishNewVersionObject)
         {
-            DataProviderType providerType = DataProviderType.NativeADO;
-            LocalDataAccessTypes localDataAccessType = LocalDataAccessTypes.MSAccess;
+            DataProviderType providerType = DataProviderType.OleDb;
+            LocalDataAccessTypes localDataAccessType = LocalDataAccessTypes.OLEDB;
 
             if (oEditorAppObject.DataAccess.IsSqlLiteEnabled())
             {
-                providerType = DataProviderType.SqlLite;
-                localDataAccessType = LocalDataAccessTypes.SqlLite;
+                providerType = DataProviderType.SQLite;
+                localDataAccessType = LocalDataAccessTypes.OLEDB;
             }
 
             PublishPKInfoByBrand publishData = new PublishPKInfoByBrand();
@@ -844,7 +844,7 @@ namespace RunUnitTestTemplate
                 {
                     oConnection.Open();
 
-                    PKToolsDataAccess.DropTable(oConnection, tempNFRCTableName, true);
+                    PKToolsDataAccess.PKToolsDataAccess.DropTable(oConnection, tempNFRCTableName, true);
                 }
             }
 
