@@ -120,7 +120,7 @@ namespace ZALDETIA.BOMGenerator.GUI
             _currentLookup = new RuleLookup();
 
             // Important for Reference to Parameters and Params screen dimensions etc.
-            _currentLookup.UseType = RuleLookupUseTypes.Range;
+            _currentLookup.UseType = RuleLookupUseTypes.BOMLookups;
 
         }
 
@@ -293,7 +293,7 @@ namespace ZALDETIA.BOMGenerator.GUI
 
         private void tsbInsert_Click(object sender, EventArgs e)
         {
-            DoPaste(new GridCopyPasteEventArgs(dgvRangeRecords, GridControlTypes.DataGridView, GridCopyPasteFunctionTypes.Insert));
+            DoPaste(new GridCopyPasteEventArgs(dgvRangeRecords, GridControlTypes.DataGridView, GridCopyPasteFunctionTypes.InsertCopiedRows));
         }
 
         private void ctmGridRightClickMenu_Copy_Click(object sender, EventArgs e)
@@ -323,7 +323,7 @@ namespace ZALDETIA.BOMGenerator.GUI
             // 8.12.2.2 -- Moved function to lookup helper.
             // 8.12.2.2 App object cannot be null. JIRA-5836 - no need to check for null.
             LookupTableUiHelper.LoadLookupTablesIntoGrid(
-                    _appObject.DataAccess.GetRuleLookupTableNames(RuleLookupUseTypes.Range, RuleLookupTypes.ThreeDimensional, 0),
+                    _appObject.DataAccess.GetRuleLookupTableNames(RuleLookupUseTypes.BOMPart, RuleLookupTypes.Range, 0),
                     dgvRange,
                     false,
                     null);
@@ -442,7 +442,7 @@ namespace ZALDETIA.BOMGenerator.GUI
             // another.
             _lastLoadedLookup = null;
             _notesForNewTable = null;
-            btnTableNotes.Image = Resources.XPNoNotes;
+            btnTableNotes.Image = WeltaRiaEditor.Properties.Resources.XPNoNotes;
             tbxRangeName.Clear();
             dgvRangeRecords.Rows.Clear();
         }
@@ -462,7 +462,7 @@ namespace ZALDETIA.BOMGenerator.GUI
                 // Update notes indicator.
                 if (!string.IsNullOrWhiteSpace(oNewlySelectedTable.ParentLookup.TableNotes))
                 {
-                    btnTableNotes.Image = Resources.XPNotes;
+                    btnTableNotes.Image = WeltaRiaEditor.Properties.Resources.XPNotes;
                 }
 
                 tbxRangeName.Text = oNewlySelectedTable.ParentLookup.Name;
@@ -519,11 +519,11 @@ namespace ZALDETIA.BOMGenerator.GUI
             RuleLookupDimRecordList tableList = new RuleLookupDimRecordList();
 
             // Get the selected table in the dgvRange grid.
-            NameValue.NameID oSelectedRuleTableName = LookupTableUiHelper.GetCurrentTable(dgvRange);
+            TormeVex.NameValue.NameID oSelectedRuleTableName = LookupTableUiHelper.GetCurrentTable(dgvRange);
             if (oSelectedRuleTableName != null)
             {
                 // Returns an empty list rather than null when nothing is selected.
-                tableList = _appObject.DataAccess.GetRuleLookupDimensionRecordList(oSelectedRuleTableName.ID, RuleLookupUseTypes.Range, true);
+                tableList = _appObject.DataAccess.GetRuleLookupDimensionRecordList(oSelectedRuleTableName.ID, RuleLookupUseTypes.BillOfMaterials, true);
             }
 
             return tableList;
@@ -538,10 +538,13 @@ namespace ZALDETIA.BOMGenerator.GUI
                 _currentLookup = new RuleLookup();
 
                 // Important for Reference to Parameters and Params screen dimensions etc.
-                _currentLookup.UseType = RuleLookupUseTypes.Range;
+                _currentLookup.UseType = RuleLookupUseTypes.BOMLookups;
             }
 
             _currentLookup.Name = tbxRangeName.Text;
+            // A stored table comes back under the use type the data access reads BOM_LookupTables by
+            // (BillOfMaterials); it saves them under BOMLookups.
+            _currentLookup.UseType = RuleLookupUseTypes.BOMLookups;
 
             // Determine the variable type.
             RangeVariable selectedRangeVariable = (RangeVariable)cboRangeVariables.SelectedItem;
@@ -639,7 +642,7 @@ namespace ZALDETIA.BOMGenerator.GUI
                     // 8.12.2.2 W# 160831-000001 - Remind about scripts after changing lookup dimension.
                     if (bVariableOriginallyUsedInRuleScript)
                     {
-                        MessageBox.Show(this, Strings.MessageUpdateScriptAfterLookupEdit, this.Text, MessageBoxButtons.OK);
+                        MessageBox.Show(this, WeltaRiaEditor.TemplatesLogicCore.Strings.MessageUpdateScriptAfterLookupEdit, this.Text, MessageBoxButtons.OK);
                     }
                 }
 
@@ -828,7 +831,7 @@ namespace ZALDETIA.BOMGenerator.GUI
                 }
 
                 // 8.12.2.2 - JIRA-5832 - Check for existing name.
-                string error = LookupTableHelper.ValidateLookupTableName(_appObject.DataAccess, strNewName, -1, RuleLookupUseTypes.Range, default(RuleLookupTypes));
+                string error = LookupTableHelper.ValidateLookupTableName(_appObject.DataAccess, strNewName, -1, RuleLookupUseTypes.BOM);
                 // The name check above passes -1 as the ID, since the copy has none yet.
                 if (!string.IsNullOrWhiteSpace(error))
                 {
@@ -841,7 +844,7 @@ namespace ZALDETIA.BOMGenerator.GUI
             // which is the selected table's rows.
             RuleLookup newTable = new RuleLookup();
             newTable.Name = strNewName;
-            newTable.UseType = RuleLookupUseTypes.Range;
+            newTable.UseType = RuleLookupUseTypes.BOMLookups;
             newTable.MainDimension = _currentLookup.MainDimension;
             newTable.MainDimensionID = _currentLookup.MainDimensionID;
             newTable.GroupID = 0; //will be assigned later when blt_ID is assigned
@@ -1087,7 +1090,7 @@ namespace ZALDETIA.BOMGenerator.GUI
             if (e.GridControlType == GridControlTypes.DataGridView)
             {
                 DataGridViewCopyPasteManager sm = new DataGridViewCopyPasteManager();
-                sm.PasteClipboard((DataGridView)e.GridControl, e.FuntionType == GridCopyPasteFunctionTypes.Insert);
+                sm.PasteClipboard((DataGridView)e.GridControl, e.FuntionType == GridCopyPasteFunctionTypes.InsertCopiedRows);
             }
         }
 

@@ -9,8 +9,8 @@ namespace ZALDETIA.BOMGenerator.GUI
     /// The BOM Generator's main window (015's start opens it with the editor's app object and the
     /// helper set to the chosen brand): it loads the brand's BOM tables into the helper and opens
     /// the tool's views on them, the grid of BOM items by product (frmGridView), the preview
-    /// of a base unit's BOM (frmPreview) and the search and replace over BOM rules and lookup
-    /// tables (frmSearchReplace).
+    /// of a base unit's BOM (frmPreview), the search and replace over BOM rules and lookup
+    /// tables (frmSearchReplace) and the BOM range tables (FormEditRangeLookups).
     /// </summary>
     public class frmMain : Form
     {
@@ -38,6 +38,7 @@ namespace ZALDETIA.BOMGenerator.GUI
             mnuView.DropDownItems.Add("&Grid View", null, (s, e) => ShowView(new frmGridView(AHC, m_oAppObject)));
             mnuView.DropDownItems.Add("&Preview", null, (s, e) => ShowView(new frmPreview(AHC)));
             mnuView.DropDownItems.Add("&Search and Replace", null, (s, e) => ShowView(new frmSearchReplace(m_oAppObject)));
+            mnuView.DropDownItems.Add("&Range Lookups", null, (s, e) => ShowView(RangeLookups()));
             mnuMain.Items.Add(mnuFile);
             mnuMain.Items.Add(mnuView);
             MainMenuStrip = mnuMain;
@@ -58,6 +59,14 @@ namespace ZALDETIA.BOMGenerator.GUI
                 MessageBox.Show(this, ex.Message, Resources.Strings.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error);
                 return false;
             }
+        }
+
+        /// <summary>The BOM range tables' editor, over the helper and the editor's app object.</summary>
+        private Form RangeLookups()
+        {
+            FormEditRangeLookups form = new FormEditRangeLookups();
+            form.Initialize(AHC, m_oAppObject);
+            return form;
         }
 
         private void ShowView(Form view)

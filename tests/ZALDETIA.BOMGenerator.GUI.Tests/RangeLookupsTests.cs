@@ -1,0 +1,58 @@
+using System.Collections.Generic;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using TormeVex.NameValue;
+using WeltaRiaEditor;
+using WeltaRiaEditor.Tests;
+using Xunit;
+
+namespace ZALDETIA.BOMGenerator.GUI.Tests
+{
+    public class RangeLookupsTests
+    {
+        private static T Field<T>(Form form, string name)
+        {
+            return (T)form.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+        }
+
+        /// <summary>
+        /// The range tables are listed from BOM_LookupTables (the data access's BOMPart range tables) and the
+        /// selected one is read under BillOfMaterials: its stored boundaries, each lowered by 0.00001 with a
+        /// first marker row for the minimum, show as ranges from one maximum to the next, with its variable.
+        /// </summary>
+        [Fact]
+        public void TheRangeTablesAreListedAndTheSelectedOneShowsItsRanges()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetRuleLookupTableNames"] = new List<NameID> { new NameID { ID = 7, Name = "MullBars" } };
+            var records = new RuleLookupDimRecordList { ParentLookup = new RuleLookup { ID = 7, Name = "MullBars", GroupID = 3, BOMLookupType = BOMRuleLookupTypes.MullWidth } };
+            records.Add(new RuleLookupDimRecord { Width = -0.00001, AttrValue = "-" });
+            records.Add(new RuleLookupDimRecord { Width = 9.99999, AttrValue = "A" });
+            records.Add(new RuleLookupDimRecord { Width = 19.99999, AttrValue = "B" });
+            dataAccess.Answers["GetRuleLookupDimensionRecordList"] = records;
+
+            using (var form = new FormEditRangeLookups())
+            {
+                form.Initialize(null, EditorMemory.Editor(dataAccess));
+                form.Show();
+
+                var names = dataAccess.Calls.First(c => c.MethodName == "GetRuleLookupTableNames");
+                Assert.Equal(new object[] { RuleLookupUseTypes.BOMPart, RuleLookupTypes.Range, 0 }, names.Args);
+                var read = dataAccess.Calls.First(c => c.MethodName == "GetRuleLookupDimensionRecordList");
+                Assert.Equal(new object[] { 7, RuleLookupUseTypes.BillOfMaterials, true }, read.Args);
+
+                Assert.Equal("MullBars", Field<TextBox>(form, "tbxRangeName").Text);
+                Assert.Equal("Mull Thickness", Field<ComboBox>(form, "cboRangeVariables").SelectedItem.ToString());
+                var rows = Field<DataGridView>(form, "dgvRangeRecords").Rows;
+                Assert.Equal(2, rows.Count);
+                Assert.Equal(0, (double)rows[0].Cells[0].Value, 6);
+                Assert.Equal(10, (double)rows[0].Cells[1].Value, 6);
+                Assert.Equal("A", rows[0].Cells[2].Value);
+                Assert.Equal(10, (double)rows[1].Cells[0].Value, 6);
+                Assert.Equal(20, (double)rows[1].Cells[1].Value, 6);
+                Assert.Equal("B", rows[1].Cells[2].Value);
+            }
+        }
+    }
+}
