@@ -531,7 +531,7 @@ namespace ZALDETIA.BOMGenerator.GUI
 
         private void UpdateTableValues()
         {
-            // Covers a save with no table loaded. The new lookup gets the Range use type, just as
+            // Covers a save with no table loaded. The new lookup gets the BOMLookups use type, just as
             // the Add button sets it.
             if (_currentLookup == null)
             {
