@@ -11,6 +11,8 @@ namespace ZALDETIA.InventoryManager
         InventoryTransfer,
         Container,
         SearchItemRequireLocation,
-        FormInventoryCount
+        FormInventoryCount,
+        // 229's container form opens the search so.
+        SelectFromInventory = Container
 	}
 }

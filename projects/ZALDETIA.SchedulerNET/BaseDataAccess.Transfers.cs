@@ -98,10 +98,10 @@ namespace ZALDETIA.SchedulerNET
                 Execute("RemoveItemContainer", "@ContainerID", item.ContainerID, "@ItemID", item.ItemID, "@ItemType", (int)item.ItemType, "@LocationName", LocationName);
         }
 
-        /// <summary>Takes the item out of the container.</summary>
-        public virtual void DeleteContainerItem(int ContainerID, int ItemID, int LocationID, int? SubLocationID, ItemTypeInventoryTransfer ItemType)
+        /// <summary>Takes the item out of the container, leaving it at the location of the name (its own location when null or empty).</summary>
+        public virtual void DeleteContainerItem(int ContainerID, int ItemID, int LocationID, string LocationName, ItemTypeInventoryTransfer ItemType)
         {
-            Execute("DeleteContainerItem", "@ContainerID", ContainerID, "@ItemID", ItemID, "@LocationID", LocationID, "@SubLocationID", SubLocationID, "@ItemType", (int)ItemType);
+            Execute("DeleteContainerItem", "@ContainerID", ContainerID, "@ItemID", ItemID, "@LocationID", LocationID, "@LocationName", LocationName, "@ItemType", (int)ItemType);
         }
     }
 }

@@ -6,6 +6,11 @@ namespace ZALDETIA.InventoryManager
     /// and the quantity each sub-location changed by, recorded by the adjustment so that it can be undone.</summary>
     public class UpdateSubLocationInfo
     {
+        /// <summary>No sub-location: the adjustment's quantity deltas are recorded only.</summary>
+        public UpdateSubLocationInfo()
+        {
+        }
+
         public UpdateSubLocationInfo(int? SubLocationID)
         {
             this.SubLocationID = SubLocationID;

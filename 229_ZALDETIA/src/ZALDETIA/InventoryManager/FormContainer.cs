@@ -2202,8 +2202,8 @@ namespace ZALDETIA.InventoryManager
                 }
 
                 var userName = this.GetUserOrCreateNewUserWithNameAndMachineID();
-                ArrayList alReport = m_oDataAccess.GetReports(SchedulerActiveReportTypes.LabelByContainerSequence, userName);
-                var newReport = new Reporting(m_oDataAccess, fileName, userName);
+                ArrayList alReport = m_oDataAccess.GetReports(SchedulerActiveReportTypes.ContainerLabel, userName);
+                var newReport = new TransactionControl.Reporting(m_oDataAccess, fileName, userName);
                 using (ReportChooser newForm = new ReportChooser(alReport))
                 {
                     newForm.PrintReports += newReport.PrintReports;
@@ -2287,11 +2287,11 @@ namespace ZALDETIA.InventoryManager
                 // The Internal flag selects the report family. The user's reports are listed
                 // first, then the defaults.
                 var rpt = this.m_oCurrentContainer.Internal == true ?
-                    SchedulerActiveReportTypes.ContainerAndMaterialInternal : SchedulerActiveReportTypes.ContainerAndMaterialExternal;
+                    SchedulerActiveReportTypes.InternalContainer : SchedulerActiveReportTypes.ExternalContainer;
                 alReport.AddRange(m_oDataAccess.GetReports(rpt, user));
                 alReport.AddRange(m_oDataAccess.GetDefaultReports(rpt, user));
 
-                var newReport = new Reporting(m_oDataAccess, fileName, user);
+                var newReport = new TransactionControl.Reporting(m_oDataAccess, fileName, user);
                 using (ReportChooser newForm = new ReportChooser(alReport))
                 {
                     newForm.PrintReports += newReport.PrintReports;

@@ -51,6 +51,9 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
         /// <summary>The chosen location's ID; 0 when none.</summary>
         public int LocationID { get; private set; }
 
+        /// <summary>The chosen location's name.</summary>
+        public string LocationName { get; private set; }
+
         public ScanPreferenceSearchFormType ScanPreferenceSearchType { get; set; }
 
         /// <summary>Whether OK needs a location (a count, a transfer, a location-bound search).</summary>
@@ -136,6 +139,7 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
             foreach (ListViewItem item in lvItems.CheckedItems)
                 SelectedItemMasterIDs.Add((int)item.Tag);
             LocationID = cboLocation.SelectedValue == null ? 0 : Convert.ToInt32(cboLocation.SelectedValue);
+            LocationName = cboLocation.Text;
             if (RequiresLocation && LocationID == 0)
             {
                 MessageBox.Show(this, "Choose a location.", Text);

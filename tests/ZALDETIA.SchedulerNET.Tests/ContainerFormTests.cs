@@ -1,0 +1,66 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.Controls;
+using ZALDETIA.InventoryManager;
+using ZALDETIA.User;
+using Xunit;
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    /// <summary>Stands in for the scheduler database's container calls: answers with the types, locations and containers a test gives and keeps what the container form saves.</summary>
+    public class ContainerData : BaseDataAccess
+    {
+        public List<ContainerType> Types = new List<ContainerType>();
+        public List<Container> Containers = new List<Container>();
+        public List<string> Writes = new List<string>();
+        public InventoryManager.Branch Location = new InventoryManager.Branch { BranchID = 4, ParentBranchID = 1, BranchName = "Dock" };
+
+        public override BranchList GetAllLocation(bool ParentBranch) { return new BranchList { Location }; }
+        public override List<ContainerType> GetAllContainerTypes() { return Types; }
+        public override List<Container> GetAllActiveContainers() { return Containers; }
+        public override InventoryManager.Branch GetParentBranch(int BranchID, bool IsLocation) { return new InventoryManager.Branch { BranchID = 1, BranchName = "Main" }; }
+        public override void SaveContainerType(ContainerType Type) { Writes.Add("type " + Type.Prefix + " " + Type.Number); }
+        public override void SaveContainer(Container Container) { Container.ContainerID = 12; Writes.Add("container " + Container.ContainerCode + " at " + Container.LocationID + " " + Container.BranchName); }
+        public override void SaveContainerTransaction(ContainerTransaction Transaction) { Writes.Add("transaction " + Transaction.Title); }
+        public override void UpdateContainerItemID(int PreviousParentContainerID, int ContainerID, string ContainerCode, int ParentContainerID) { Writes.Add("parent " + ParentContainerID); }
+        public override void BubbleUpContainerTransaction(int ContainerID, string Title, List<ContainerWithQuantity> Before, List<ContainerWithQuantity> After) { Writes.Add("bubble " + Title); }
+    }
+
+    public class ContainerFormTests
+    {
+        private static T Find<T>(Control parent, string name) where T : Control
+        {
+            return (T)parent.Controls.Find(name, true)[0];
+        }
+
+        [Fact]
+        public void ANewContainerIsCodedAfterItsTypesLastNumberAndSavedWithItsTypeAndBranchMove()
+        {
+            RecordingDataAccess config = RecordingDataAccess.Configured("");
+            ContainerData data = new ContainerData();
+            clsUser user = new clsUser { UserName = "stock", UserID = Guid.NewGuid(), SecurityXML = "<ZALDETIASecurity><TPContainerAdd Value=\"1\" /></ZALDETIASecurity>" };
+            data.Initialize("", "", "", Guid.Empty, config.SchedulerConfiguration, user, "");
+            data.Types.Add(new ContainerType { ContainerTypeID = 2, Name = "Box", Prefix = "BOX", Number = 41 });
+            foreach (string code in new[] { "BOX-10", "CART", "BOX-9" })
+                data.Containers.Add(new Container { ContainerID = code.Length, ContainerCode = code });
+
+            using (FormContainer form = new FormContainer(null, data, new clsApplicationObject { User = user }, config.SchedulerConfiguration))
+            {
+                form.Show();
+                // The possible parents: none first, then by prefix and number (BOX-9 before BOX-10).
+                Assert.Equal(new[] { "None", "BOX-9", "BOX-10", "CART" },
+                    Find<AutoCompleteComboBox>(form, "cboParent").Items.Cast<object>().Select(i => i is Container ? ((Container)i).ContainerCode : i.ToString()));
+                Assert.Equal("BOX-042", Find<TextBox>(form, "txtContainerCode").Text);
+
+                Find<Button>(form, "btnSave").PerformClick();
+
+                Assert.Equal(new[] { "type BOX 42", "container BOX-042 at 4 Main", "transaction New Container; Branch Movement", "parent 0",
+                    "bubble New Container; Branch Movement (BOX-042 - Out)", "bubble New Container; Branch Movement (BOX-042 - In)" }, data.Writes);
+                Assert.Equal(DialogResult.OK, form.DialogResult);
+            }
+        }
+    }
+}
