@@ -16,16 +16,23 @@ namespace ZALDETIA.SchedulerNET.Tests
         public List<ContainerType> Types = new List<ContainerType>();
         public List<Container> Containers = new List<Container>();
         public List<string> Writes = new List<string>();
-        public InventoryManager.Branch Location = new InventoryManager.Branch { BranchID = 4, ParentBranchID = 1, BranchName = "Dock" };
+        public InventoryManager.Branch Location = new InventoryManager.Branch { BranchID = 4, BranchName = "Main" };
 
         public override BranchList GetAllLocation(bool ParentBranch) { return new BranchList { Location }; }
         public override List<ContainerType> GetAllContainerTypes() { return Types; }
         public override List<Container> GetAllActiveContainers() { return Containers; }
-        public override InventoryManager.Branch GetParentBranch(int BranchID, bool IsLocation) { return new InventoryManager.Branch { BranchID = 1, BranchName = "Main" }; }
+        public override InventoryManager.Branch GetParentBranch(int BranchID, bool IsLocation) { return new InventoryManager.Branch { BranchID = 4, BranchName = "Main" }; }
         public override void SaveContainerType(ContainerType Type) { Writes.Add("type " + Type.Prefix + " " + Type.Number); }
         public override void SaveContainer(Container Container) { Container.ContainerID = 12; Writes.Add("container " + Container.ContainerCode + " at " + Container.LocationID + " " + Container.BranchName); }
         public override void SaveContainerTransaction(ContainerTransaction Transaction) { Writes.Add("transaction " + Transaction.Title); }
         public override void UpdateContainerItemID(int PreviousParentContainerID, int ContainerID, string ContainerCode, int ParentContainerID) { Writes.Add("parent " + ParentContainerID); }
+        public override ContainerWithQuantity GetContainer(int ContainerID, bool CalculateTotalQuantityOnHand)
+        {
+            Container container = Containers.First(c => c.ContainerID == ContainerID);
+            return new ContainerWithQuantity { ContainerID = ContainerID, ContainerCode = container.ContainerCode, ParentContainerID = container.ParentContainerID,
+                LocationID = container.LocationID, ContainerTypeID = container.ContainerTypeID, IsActive = true };
+        }
+        public override List<ItemContainer> GetAllItemsForContainer(int ContainerID) { return new List<ItemContainer>(); }
         public override void BubbleUpContainerTransaction(int ContainerID, string Title, List<ContainerWithQuantity> Before, List<ContainerWithQuantity> After) { Writes.Add("bubble " + Title); }
     }
 
@@ -60,6 +67,30 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(new[] { "type BOX 42", "container BOX-042 at 4 Main", "transaction New Container; Branch Movement", "parent 0",
                     "bubble New Container; Branch Movement (BOX-042 - Out)", "bubble New Container; Branch Movement (BOX-042 - In)" }, data.Writes);
                 Assert.Equal(DialogResult.OK, form.DialogResult);
+            }
+        }
+
+        [Fact]
+        public void AContainerCannotBeMovedIntoOneOfItsOwnChildren()
+        {
+            RecordingDataAccess config = RecordingDataAccess.Configured("");
+            ContainerData data = new ContainerData();
+            clsUser user = new clsUser { UserName = "stock", UserID = Guid.NewGuid(), SecurityXML = "<ZALDETIASecurity><TPContainerEdit Value=\"1\" /></ZALDETIASecurity>" };
+            data.Initialize("", "", "", Guid.Empty, config.SchedulerConfiguration, user, "");
+            data.Types.Add(new ContainerType { ContainerTypeID = 2, Name = "Box", Prefix = "BOX", Number = 42 });
+            data.Containers.Add(new Container { ContainerID = 12, ContainerCode = "BOX-042", ContainerTypeID = 2, LocationID = 4 });
+            data.Containers.Add(new Container { ContainerID = 5, ContainerCode = "BOX-009", ContainerTypeID = 2, LocationID = 4, ParentContainerID = 12 });
+
+            using (FormContainer form = new FormContainer(null, data, new clsApplicationObject { User = user }, 12, config.SchedulerConfiguration))
+            {
+                form.Show();
+                AutoCompleteComboBox parents = Find<AutoCompleteComboBox>(form, "cboParent");
+                parents.SelectedIndex = parents.FindStringExact("BOX-009");
+
+                string message = MessageBoxCloser.Run(() => Find<Button>(form, "btnSave").PerformClick());
+
+                Assert.Equal("BOX-042 is a child of BOX-009. Please choose a valid parent container to continue.", message);
+                Assert.Empty(data.Writes);
             }
         }
     }

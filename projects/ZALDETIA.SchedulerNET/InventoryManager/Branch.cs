@@ -30,5 +30,17 @@ namespace ZALDETIA.InventoryManager
         {
             return BranchName;
         }
+
+        /// <summary>Branches are the same branch by their ID (the container form selects the branch it reads again in its list).</summary>
+        public override bool Equals(object obj)
+        {
+            Branch other = obj as Branch;
+            return other != null && other.BranchID == BranchID;
+        }
+
+        public override int GetHashCode()
+        {
+            return BranchID;
+        }
     }
 }
