@@ -2188,11 +2188,11 @@ namespace ZALDETIA.InventoryManager
             if (this.m_oOriginalContainer != null)
             {
                 rootFolder = typeof(FormContainer).Assembly.Location;
-                rootFolder = rootFolder.Substring(0, rootFolder.LastIndexOf("\\"));
+                rootFolder = Path.GetDirectoryName(rootFolder);
                 // The XML goes to a GUID-named file beside the assembly, so concurrent prints do
                 // not collide. The report reads it, and it is deleted after the chooser closes;
                 // the folder must be writable.
-                fileName = rootFolder + "\\" + System.Guid.NewGuid().ToString() + ".xml";
+                fileName = Path.Combine(rootFolder, System.Guid.NewGuid().ToString() + ".xml");
                 using (StreamWriter writer = new StreamWriter(fileName, false))
                 {
                     var alItems = m_oDataAccess.GetAllItemsForContainer(this.m_oOriginalContainer.ContainerID);
@@ -2269,10 +2269,10 @@ namespace ZALDETIA.InventoryManager
                     xmlTest += "</ContainerReport>";
 
                     rootFolder = typeof(FormContainer).Assembly.Location;
-                    rootFolder = rootFolder.Substring(0, rootFolder.LastIndexOf("\\"));
+                    rootFolder = Path.GetDirectoryName(rootFolder);
                 }
 
-                var fileName = rootFolder + "\\" + System.Guid.NewGuid().ToString() + ".xml";
+                var fileName = Path.Combine(rootFolder, System.Guid.NewGuid().ToString() + ".xml");
 
                 using (StreamWriter writer = new StreamWriter(fileName, false))
                 {
