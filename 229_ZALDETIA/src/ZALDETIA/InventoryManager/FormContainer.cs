@@ -2188,11 +2188,11 @@ namespace ZALDETIA.InventoryManager
             if (this.m_oOriginalContainer != null)
             {
                 rootFolder = typeof(FormContainer).Assembly.Location;
-                rootFolder = rootFolder.Substring(0, rootFolder.LastIndexOf("\\"));
+                rootFolder = Path.GetDirectoryName(rootFolder);
                 // The XML goes to a GUID-named file beside the assembly, so concurrent prints do
                 // not collide. The report reads it, and it is deleted after the chooser closes;
                 // the folder must be writable.
-                fileName = rootFolder + "\\" + System.Guid.NewGuid().ToString() + ".xml";
+                fileName = Path.Combine(rootFolder, System.Guid.NewGuid().ToString() + ".xml");
                 using (StreamWriter writer = new StreamWriter(fileName, false))
                 {
                     var alItems = m_oDataAccess.GetAllItemsForContainer(this.m_oOriginalContainer.ContainerID);
@@ -2202,8 +2202,8 @@ namespace ZALDETIA.InventoryManager
                 }
 
                 var userName = this.GetUserOrCreateNewUserWithNameAndMachineID();
-                ArrayList alReport = m_oDataAccess.GetReports(SchedulerActiveReportTypes.LabelByContainerSequence, userName);
-                var newReport = new Reporting(m_oDataAccess, fileName, userName);
+                ArrayList alReport = m_oDataAccess.GetReports(SchedulerActiveReportTypes.ContainerLabel, userName);
+                var newReport = new TransactionControl.Reporting(m_oDataAccess, fileName, userName);
                 using (ReportChooser newForm = new ReportChooser(alReport))
                 {
                     newForm.PrintReports += newReport.PrintReports;
@@ -2269,10 +2269,10 @@ namespace ZALDETIA.InventoryManager
                     xmlTest += "</ContainerReport>";
 
                     rootFolder = typeof(FormContainer).Assembly.Location;
-                    rootFolder = rootFolder.Substring(0, rootFolder.LastIndexOf("\\"));
+                    rootFolder = Path.GetDirectoryName(rootFolder);
                 }
 
-                var fileName = rootFolder + "\\" + System.Guid.NewGuid().ToString() + ".xml";
+                var fileName = Path.Combine(rootFolder, System.Guid.NewGuid().ToString() + ".xml");
 
                 using (StreamWriter writer = new StreamWriter(fileName, false))
                 {
@@ -2287,11 +2287,11 @@ namespace ZALDETIA.InventoryManager
                 // The Internal flag selects the report family. The user's reports are listed
                 // first, then the defaults.
                 var rpt = this.m_oCurrentContainer.Internal == true ?
-                    SchedulerActiveReportTypes.ContainerAndMaterialInternal : SchedulerActiveReportTypes.ContainerAndMaterialExternal;
+                    SchedulerActiveReportTypes.InternalContainer : SchedulerActiveReportTypes.ExternalContainer;
                 alReport.AddRange(m_oDataAccess.GetReports(rpt, user));
                 alReport.AddRange(m_oDataAccess.GetDefaultReports(rpt, user));
 
-                var newReport = new Reporting(m_oDataAccess, fileName, user);
+                var newReport = new TransactionControl.Reporting(m_oDataAccess, fileName, user);
                 using (ReportChooser newForm = new ReportChooser(alReport))
                 {
                     newForm.PrintReports += newReport.PrintReports;
