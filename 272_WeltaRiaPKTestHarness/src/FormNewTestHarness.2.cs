@@ -180,7 +180,7 @@ namespace WeltaRia.PKTestHarness
 		    {
 		        gcNewWorkFlow = new ZALDETIA.GlobalChanges.GCNewWorkFlow();
 		        gcNewWorkFlow.Initialize(oQuote, m_oProgrammingPoints, m_oAppObject);
-		        gcNewWorkFlow.GlobalChangesContext = GlobalChanges.GlobalChangesContext.NewItems;
+		        gcNewWorkFlow.GlobalChangesContext = ZALDETIA.GlobalChanges.GlobalChangesContext.NewItems;
 		        gcNewWorkFlow.CreateConfiguratorFromTestHarness = CreateConfiguratorForGlobalChange;
 		        // The global-change workflow is added to the options only when the edited line has
 		        // candidates for it. Otherwise only the savings-rules workflow runs.

@@ -14,6 +14,12 @@ namespace TormeVex
 			Show(thread, message, caption, null);
 		}
 
+		/// <summary>As Show with a parameter; the box is always modal here, so the flag (the test harness passes false) changes nothing.</summary>
+		public static void Show(Thread thread, string message, string caption, bool modeless, object parameter)
+		{
+			Show(thread, message, caption, parameter);
+		}
+
 		/// <summary>Starts thread with parameter (none when null) and shows the box until it ends.</summary>
 		public static void Show(Thread thread, string message, string caption, object parameter)
 		{

@@ -8,7 +8,7 @@ namespace ZALDETIA.CallOldParadigm
     /// Hands the quote's managed accessories to a line item master the configurator returned (016's
     /// CallConfigurator, after each new or edited line when the quote has any).
     /// </summary>
-    public static class ManagedAccessoryHelpers
+    public static partial class ManagedAccessoryHelpers
     {
         /// <summary>
         /// Would mark the master's lines whose accessory code the quote manages. ManagedAccessory declares

@@ -16,7 +16,7 @@ namespace ZALDETIA.LocalDataAccess
     /// extension gives (ZALDETIA.AutoloaderLib.DBFactory: .sdf SQL Server Compact, .db3 SQLite,
     /// else Access) with the password of the key file beside it.
     /// </summary>
-    public static class clsDataAccessStatic
+    public static partial class clsDataAccessStatic
     {
         /// <summary>
         /// The schema sets that DBSchemaUpdater.xml lists, each with the database's own version of

@@ -10,7 +10,7 @@ using ZALDETIA.ApplicationObject;
 namespace ZALDETIA.GlobalChanges
 {
     /// <summary>After a line's edit, offers its changed answers to the quote's other lines of the same brand and configurator.</summary>
-    public class GCNewWorkFlow
+    public partial class GCNewWorkFlow
     {
         private clsQuotation m_oQuote;
 

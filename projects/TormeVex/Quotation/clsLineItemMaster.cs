@@ -262,6 +262,22 @@ namespace TormeVex.Quotation
             return GetAllLineItems().Exists(item => item.OverrideCustomerPrice || (!customerOnly && item.OverrideDealerPrice));
         }
 
+        /// <summary>
+        /// A copy of the line with a new ID and the given number; its line items are copied with new IDs. Without keepDrawingData
+        /// the copy has no drawing, without keepConfigData no unit configuration, without keepPrefPrice its items take the
+        /// quote's margin preferences again.
+        /// </summary>
+        public clsLineItemMaster SmartClone(int number, bool keepConfigData, bool keepDrawingData, bool keepPrefPrice)
+        {
+            clsLineItemMaster clone = SmartClone(number);
+            clone.ResetFieldsForCopy(false, false, false, !keepDrawingData, keepPrefPrice, false);
+            if (!keepConfigData)
+                clone.UnitConfiguration = null;
+            if (!keepPrefPrice)
+                clone.GetAllLineItems().ForEach(item => item.MarginPreferencesSet = false);
+            return clone;
+        }
+
         /// <summary>A copy of the line with a new ID and the given number; its line items are copied with new IDs.</summary>
         public clsLineItemMaster SmartClone(int number)
         {

@@ -46,3 +46,5 @@ namespace ZALDETIA.MainControllerControlLibrary { }
 namespace ZALDETIA.PricingPerformance { }
 namespace ZALDETIA.ProgrammingPoints { }
 namespace ZALDETIA.RaptorDataAccess { }
+namespace ZALDETIA.Help { }
+namespace ZALDETIA.Logging { }

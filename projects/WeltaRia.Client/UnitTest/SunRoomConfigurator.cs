@@ -5,7 +5,7 @@ namespace WeltaRia
     /// loads (292's CreateConfigurator), is in no part. It runs the window-and-door configurator
     /// so that such a version opens (README, WeltaRia.Client).
     /// </summary>
-    public class SunRoomConfigurator : WindowAndDoorConfigurator
+    public partial class SunRoomConfigurator : WindowAndDoorConfigurator
     {
     }
 }

@@ -122,7 +122,7 @@ namespace ZALDETIA.HelperClasses
         }
     }
 
-    public static class QuotePreferencesHelper
+    public static partial class QuotePreferencesHelper
     {
         /// <summary>The quote's preferences as the XML the quote is saved with.</summary>
         public static void RegenerateQuotePreferencesXml(clsQuotation quote)
