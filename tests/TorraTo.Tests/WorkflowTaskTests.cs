@@ -2,9 +2,8 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using System.Net;
 using System.ServiceModel;
-using System.ServiceModel.Channels;
+using System.Threading;
 using System.Windows.Forms;
 using FenveTor;
 using GarvaFen;
@@ -58,7 +57,7 @@ namespace TorraTo.Tests
         }
 
         private static readonly string PreferenceFile = Path.Combine(Application.StartupPath, WorkFlowTaskPreferenceHelper.WORKFLOW_TASK_PREFERENCE_FILE);
-        /// <summary>One service for the class's tests: Mono's host opened anew on another port does not always answer.</summary>
+        /// <summary>One service for the class's tests, on the client's binding.</summary>
         public class Service : IDisposable
         {
             internal readonly TaskService Tasks = new TaskService();
@@ -68,17 +67,8 @@ namespace TorraTo.Tests
             public Service()
             {
                 m_oHost = new ServiceHost(Tasks, new Uri("http://127.0.0.1:" + Port + "/"));
-                // The client's binding (WSHttpBinding without security) over connections closed after each answer: Mono's
-                // client now and then waits out its timeout on a connection kept open.
-                var binding = new CustomBinding(new WSHttpBinding(SecurityMode.None));
-                binding.Elements.Find<HttpTransportBindingElement>().KeepAliveEnabled = false;
-                m_oHost.AddServiceEndpoint(typeof(IAlveVioWebService), binding, "AlveVioWebService.svc");
-                // Each test's page keeps its own client open, and the service answers on pool threads.
-                ServicePointManager.DefaultConnectionLimit = 64;
-                ServicePointManager.Expect100Continue = false;
-                System.Threading.ThreadPool.SetMinThreads(32, 32);
-                // Opened away from the test's WinForms thread, whose synchronization context the host would wait on.
-                System.Threading.Tasks.Task.Run(() => m_oHost.Open()).Wait();
+                m_oHost.AddServiceEndpoint(typeof(IAlveVioWebService), new WSHttpBinding(SecurityMode.None), "AlveVioWebService.svc");
+                m_oHost.Open();
             }
 
             public void Dispose()
@@ -93,6 +83,11 @@ namespace TorraTo.Tests
 
         public WorkflowTaskTests(Service service)
         {
+            // The page calls its service synchronously on this thread, where no message loop runs. Under Mono each new
+            // control installs a WinForms synchronization context here, and HttpWebRequest continues a request whose
+            // stream it hands out at once on the caller's context: the reply would wait there until the call times out.
+            WindowsFormsSynchronizationContext.AutoInstall = false;
+            SynchronizationContext.SetSynchronizationContext(null);
             m_oService = service.Tasks;
             File.Delete(PreferenceFile);
             m_oService.Tasks.Clear();
