@@ -1415,7 +1415,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 else
                 {
                     string appPath = typeof(AdvancedShippingControl).Assembly.Location;
-                    m_sPreferenceFile = appPath.Substring(0, appPath.LastIndexOf("\\")) + "\\" + PREFERENCE_FILE_NAME;
+                    m_sPreferenceFile = appPath.Substring(0, appPath.LastIndexOf(Path.DirectorySeparatorChar)) + Path.DirectorySeparatorChar + PREFERENCE_FILE_NAME;
                 }
                 // The old file is deleted first because it is saved as hidden, and creating a file
                 // over an existing hidden one fails with an access error.
@@ -1455,7 +1455,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             else
             {
                 string appPath = typeof(AdvancedShippingControl).Assembly.Location;
-                m_sPreferenceFile = appPath.Substring(0, appPath.LastIndexOf("\\")) + "\\" + PREFERENCE_FILE_NAME;
+                m_sPreferenceFile = appPath.Substring(0, appPath.LastIndexOf(Path.DirectorySeparatorChar)) + Path.DirectorySeparatorChar + PREFERENCE_FILE_NAME;
             }
             // With no file, the designer widths stay.
             if (!File.Exists(m_sPreferenceFile)) return;
@@ -2295,7 +2295,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             var selectedWorkOrderGroups = new WorkOrderGroupList();
 
             // create a dictionary to hold item and assembly count lookup values
-            IDictionary<Guid, int> workOrderGroupAssembliesCounts = new Dictionary<Guid, int>();
+            IDictionary<int, int> workOrderGroupAssembliesCounts = new Dictionary<int, int>();
 
             if (lvWorkOrderGroups.SelectedItems.Count > 0)
             {
@@ -2346,7 +2346,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 {
                     shipmentId = wog.ShipmentID;
                     int assemblyCount = 0;
-                    Guid woGroupId = Guid.Empty;
+                    int woGroupId = 0;
                     woGroupId = wog.ID;
                     workOrderGroupAssembliesCounts.TryGetValue(woGroupId, out assemblyCount);
                     // Checked again against the same counts, so the skip matches the selection
@@ -2807,7 +2807,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         /// Reads only id, number and line item for each order. On any error the error dialog is
         /// shown, and the orders read so far are returned.
         /// </summary>
-        private WorkOrderList GetWorkOrdersByWorkOrderGroupID(Guid workOrderGroupID)
+        private WorkOrderList GetWorkOrdersByWorkOrderGroupID(int workOrderGroupID)
         {
             WorkOrderList workOrders = new WorkOrderList();
             SqlConnection conn = null;
@@ -2819,14 +2819,14 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 SqlCommand oComm = new SqlCommand("GetWorkOrdersForWorkOrderGroupByWorkOrderGroupID", conn);
                 oComm.CommandType = CommandType.StoredProcedure;
                 oComm.CommandTimeout = m_oConfig.CommandTimeOut;
-                oComm.Parameters.Add("@WorkOrderGroupID", SqlDbType.UniqueIdentifier);
+                oComm.Parameters.Add("@WorkOrderGroupID", SqlDbType.Int);
                 oComm.Parameters["@WorkOrderGroupID"].Value = workOrderGroupID;
                 oReader = oComm.ExecuteReader();
 
                 while (oReader.Read())
                 {
                     WorkOrder workOrder = new WorkOrder();
-                    if (oReader["WorkOrderID"] != System.DBNull.Value) workOrder.WorkOrderID = Convert.ToInt32(oReader["WorkOrderID"]);
+                    if (oReader["WorkOrderID"] != System.DBNull.Value) workOrder.WorkOrderID = oReader["WorkOrderID"].ToString();
                     if (oReader["WorkOrderNumber"] != System.DBNull.Value) workOrder.WorkOrderNumber = oReader["WorkOrderNumber"].ToString();
                     if (oReader["LineItemID"] != System.DBNull.Value) workOrder.LineItemID = new Guid(oReader["LineItemID"].ToString());
                     workOrder.SplitFlag = true; // because it's WorkOrderGroupID it's guaranteed to be split!

@@ -165,7 +165,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 					WorkOrder oWO = new WorkOrder();
 					if (reader["WorkOrderID"] != DBNull.Value)
 					{
-						oWO.WorkOrderID = Convert.ToInt32(reader["WorkOrderID"]);
+						oWO.WorkOrderID = reader["WorkOrderID"].ToString();
 					}
 					if (reader["WorkOrderNumber"] != DBNull.Value)
 					{
@@ -248,8 +248,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 				// fetched again.
 				if (oWO.Assemblies == null || oWO.Assemblies.Count == 0)
 				{
-					List<AssemblySequence> ASs = GetAssemblyInformation(oWO.WorkOrderID);
-					oWO.Assemblies = ASs;
+					List<AssemblySequence> ASs = GetAssemblyInformation(Convert.ToInt32(oWO.WorkOrderID));
+					oWO.Assemblies = new ArrayList(ASs);
 				}
 				PopulateAssemblies(oWO);
 			}
@@ -310,8 +310,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 					// This work order was never opened in the grid, so its sequences are loaded
 					// now. Those that are unplanned or already on the default shipment are sent to
 					// the default shipment.
-					List<AssemblySequence> ASS = GetAssemblyInformation(oWO.WorkOrderID);
-					oWO.Assemblies = ASS;
+					List<AssemblySequence> ASS = GetAssemblyInformation(Convert.ToInt32(oWO.WorkOrderID));
+					oWO.Assemblies = new ArrayList(ASS);
 					if (oWO.Assemblies != null)
 					{
 						foreach (AssemblySequence oAS in oWO.Assemblies)
@@ -563,7 +563,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 				Stack<int> parentIDs = new Stack<int>();
 				int level = 0;
 				int lastParentID = 0;
-				foreach (AssemblySequence oAS in oWO.Assemblies.OrderBy(m => m.SequenceNumber))
+				foreach (AssemblySequence oAS in oWO.Assemblies.Cast<AssemblySequence>().OrderBy(m => m.SequenceNumber))
 				{
 					iGRow oRow = grdAssemblies.Rows.Add();
 					oRow.TreeButton = iGTreeButtonState.Visible;
@@ -724,7 +724,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 					}
 					if (reader["WorkOrderGroupID"] != DBNull.Value)
 					{
-						AS.WorkOrderGroupID = (Guid)reader["WorkOrderGroupID"];
+						AS.WorkOrderGroupID = Convert.ToInt32(reader["WorkOrderGroupID"]);
 					}
 					if (reader["ShipmentID"] != DBNull.Value)
 					{

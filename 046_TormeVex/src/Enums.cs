@@ -595,6 +595,9 @@ namespace TormeVex
         ConfigureExisting,
         SeldaVex,
         Wood,
+        // 013's shipment editor loads sash orders one by one, as windows; Default is its starting value.
+        Sash,
+        Default,
         WinDoor = WindowAndDoor,
         Window = WindowAndDoor,
         Services = ServiceOrder,

@@ -231,9 +231,15 @@ namespace ZALDETIA.SchedulerNET
         Open = 0,
         InTransit = 1,
         Arrived = 2,
+        // 013's shipment editor: an internal shipment that has shipped.
+        Shipped = 3,
         // 013's weekly shipment editor names the two states a new shipment starts in.
         NotStaged = NotInternal,
         Incomplete = Open,
+        // 013's shipment editor names the state of a shipment that is not internal, and a new internal one's, so.
+        None = NotInternal,
+        NotInternalShipment = NotInternal,
+        Not_Shipped = Open,
     }
 
     /// <summary>
@@ -568,6 +574,9 @@ namespace ZALDETIA.SchedulerNET
         WorkOrderPlanShipDate = 0,
         ShipmentShipDate = 1,
         ShippedDate,
+        // 013's shipment editor checks the work orders against the shipment's ship date under these names.
+        Shipment = ShipmentShipDate,
+        SHIPDATE_ArrayList_WOObject = ShipmentShipDate,
     }
     #endregion
 }

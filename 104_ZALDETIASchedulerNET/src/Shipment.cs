@@ -13,7 +13,7 @@ namespace ZALDETIA.SchedulerNET
 	/// Summary description for Shipment.
 	/// </summary>
 
-	public class Shipment: TormeVex.BaseSerialization
+	public class Shipment: TormeVex.BaseSerialization, TormeVex.Scheduling.IShipmentLoad
 	{
 
         #region MemberVariables

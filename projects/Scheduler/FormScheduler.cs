@@ -76,6 +76,17 @@ namespace ZALDETIA.SchedulerNET
                 control.Initialize(m_oAppObject, m_oDataAccess);
                 return control;
             });
+            AddScreen("Shipping", "New Shipment", () => new FormAddEditShipment(m_oAppObject, m_oDataAccess, m_oConfig, new Shipment(), false));
+            AddScreen("Shipping", "Edit Shipment", () =>
+            {
+                using (FormSelectShipments select = new FormSelectShipments(m_oDataAccess.GetShipments((ShipmentStatus[])Enum.GetValues(typeof(ShipmentStatus)))))
+                {
+                    if (select.ShowDialog(this) != DialogResult.OK || select.SelectedShipments.Count == 0)
+                        return null;
+                    Shipment shipment = m_oDataAccess.GetShipment(select.SelectedShipments[0].ID);
+                    return shipment == null ? null : new FormAddEditShipment(m_oAppObject, m_oDataAccess, m_oConfig, shipment, true);
+                }
+            });
             AddScreen("Shipping", "Drop ETA", () => { DropETAControl control = new DropETAControl(); control.Initialize(m_oAppObject, m_oDataAccess, Icon); return control; });
             AddScreen("Shipping", "Weekly Shipment", () => { AddWeeklyShipmentControl control = new AddWeeklyShipmentControl(); control.Initialize(m_oDataAccess, m_oConfig, new WeeklyShipment(), m_oAppObject.User); return control; });
             AddScreen("Shipping", "Shipping Reports", () =>

@@ -4,3 +4,5 @@ global using Truck = TormeVex.Scheduling.Truck;
 global using StatusSearch = ZALDETIA.SchedulerNET.Invoicing.StatusSearch;
 // 013's report selection and packing slip call 065's ReportingHelper without its namespace.
 global using ReportingHelper = ReportingShared.ReportingHelper;
+// 013's shipment details name the scheduler's configuration under a Configuration namespace, which no part holds.
+global using Configuration = ZALDETIA.SchedulerNET;

@@ -48,7 +48,7 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Works out the shipment's status from what is loaded on it, stores it and returns it (a ShipmentStatus).</summary>
         public virtual int UpdateShipmentStatus(SqlConnection Connection, int ShipmentID)
         {
-            return Convert.ToInt32(Procedure(Connection, "UpdateShipmentStatus", "@ShipmentID", ShipmentID).ExecuteScalar());
+            return Convert.ToInt32(ScalarOn(Connection, "UpdateShipmentStatus", "@ShipmentID", ShipmentID));
         }
 
         public virtual bool IsAllOrdersLoadedToShipment(int ShipmentID)

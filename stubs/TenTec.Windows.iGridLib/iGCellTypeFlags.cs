@@ -9,6 +9,9 @@ namespace TenTec.Windows.iGridLib
     {
         NotSet = 0,
         NoTextEdit = 1,
-        ReadOnlyDropDownListControl = 2
+        ReadOnlyDropDownListControl = 2,
+        // 013's split of a work order into assemblies: a drop-down cell with no value until one is chosen.
+        NoDefaultValue = 4,
+        Unassigned = 8
     }
 }

@@ -5,7 +5,7 @@ using System.Collections.Generic;
 
 namespace TenTec.Windows.iGridLib
 {
-    public class iGDropDownList : IiGDropDownControl
+    public partial class iGDropDownList : IiGDropDownControl
     {
         public iGDropDownList()
         {

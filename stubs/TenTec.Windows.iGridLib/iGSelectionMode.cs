@@ -5,6 +5,8 @@ namespace TenTec.Windows.iGridLib
     {
         One,
         MultiSimple,
-        MultiExtended
+        MultiExtended,
+        // 013's split of a work order into assemblies selects rows in ranges.
+        MultiRange = MultiExtended
     }
 }

@@ -21,7 +21,9 @@ namespace ZALDETIA.SchedulerNET
         Loaded = 2,
         Shipped = 3,
         InTransit = 4,
-        PartiallyDelivered = 5
+        PartiallyDelivered = 5,
+        // 013's split of a work order into assemblies skips a cancelled shipment.
+        Cancelled = 6
     }
 
     // Shipping

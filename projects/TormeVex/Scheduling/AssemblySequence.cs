@@ -22,5 +22,17 @@ namespace TormeVex.Scheduling
         public ScheduledStatus DeliveryStatus { get; set; }
         public int SkippedDeliveryBackOrderReasonID { get; set; }
         public string SkippedDeliveryComment { get; set; } = string.Empty;
-    }
+    
+        // What 013's split of a work order into assemblies reads and sets.
+        public int AssemblyID { get; set; }
+        public int ParentAssemblyID { get; set; }
+        public AssemblyStatus Status { get; set; }
+        public int WorkOrderGroupID { get; set; }
+        public int CurrentShipmentID { get; set; }
+        public string CurrentShipmentNumber { get; set; } = string.Empty;
+        public string CurrentShipmentName { get; set; } = string.Empty;
+        /// <summary>Set when the sequence goes to the shipment AddToNewShipmentID.</summary>
+        public bool AddToNewShipment { get; set; }
+        public int AddToNewShipmentID { get; set; }
+}
 }

@@ -26,5 +26,11 @@ namespace TormeVex.Scheduling
             return Method == null ? null : Method.Name;
         }
 
-    }
+    
+        /// <summary>The combo boxes of 013's shipment and weekly shipment editors list the methods, and read the chosen one's text, by name.</summary>
+        public override string ToString()
+        {
+            return Name;
+        }
+}
 }

@@ -150,14 +150,30 @@ namespace TormeVex.Scheduling
         public string ShippingMethod { get; set; } = string.Empty;
         public string ShippingZone { get; set; } = string.Empty;
         public string ShippingMethod2 { get; set; } = string.Empty;
-        public int ShippingMethod2ID { get; set; }
+        public Guid ShippingMethod2ID { get; set; }
         public string ShippingZone2 { get; set; } = string.Empty;
-        public int ShippingZone2ID { get; set; }
+        public Guid ShippingZone2ID { get; set; }
         public string TruckingMethod { get; set; } = string.Empty;
         public int TruckingMethodID { get; set; }
         public string WOShippingMethod { get; set; } = string.Empty;
         public string TrackingNumber { get; set; } = string.Empty;
         public int DropNumber { get; set; }
+        // What 013's shipment editor reads and sets of a work order: its client, load, packaging (one unit's weight;
+        // Weight is the order's without it, TotalWeight with it), printed flags (1 printed), back order and the move.
+        public Guid ClientID { get; set; }
+        public bool IsLoaded { get; set; }
+        public int PackagingID { get; set; }
+        public string PackagingName { get; set; } = string.Empty;
+        public double PackagingWeight { get; set; }
+        public double Weight { get; set; }
+        public int WOManifestPrinted { get; set; }
+        public int WOPackingSlipPrinted { get; set; }
+        public bool HasSplitAssembly { get; set; }
+        public int BackOrderReasonID { get; set; } = -1;
+        public string BackOrderComment { get; set; } = string.Empty;
+        /// <summary>Set on the orders the user confirmed in the move dialog.</summary>
+        [Serialization(false)]
+        public bool RemoveFromShipment { get; set; }
         #endregion
 
         #region Bills of materials

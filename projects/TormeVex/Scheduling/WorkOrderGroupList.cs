@@ -1,3 +1,5 @@
+using System;
+using System.Linq;
 using System.Collections.Generic;
 using System.Text;
 using System.Xml;
@@ -55,5 +57,23 @@ namespace TormeVex.Scheduling
                 Add(group);
             }
         }
-    }
+    
+        // What a drag of groups out of 013's shipment editor hands back from the drop target: which control took them
+        // ("baseShippingControl1", "advancedShippingControl1"), whether it did, and how (StatusMove 1 removed from the
+        // shipment, 2 moved to ShipmentID).
+        public string DragNDropTo { get; set; } = string.Empty;
+        public bool DragNDropSuccess { get; set; }
+        public int StatusMove { get; set; }
+        public int ShipmentID { get; set; }
+
+        /// <summary>Sorts the groups in place by ship zone, then drop number, then their Ordering (groups equal on all three keep their order).</summary>
+        public void SortMe()
+        {
+            List<WorkOrderGroup> sorted = this.Select((group, index) => new { group, index })
+                .OrderBy(x => x.group.ShippingZone2, StringComparer.CurrentCultureIgnoreCase).ThenBy(x => x.group.DropNumber)
+                .ThenBy(x => x.group.Ordering).ThenBy(x => x.index).Select(x => x.group).ToList();
+            Clear();
+            AddRange(sorted);
+        }
+}
 }

@@ -61,5 +61,9 @@ namespace TormeVex.Scheduling
                 clone.Add(order.CloneMe());
             return clone;
         }
-    }
+    
+        // What a drop of work orders on 013's shipment editor reads: the list's own warning and whether the drop took them.
+        public string Warning { get; set; } = string.Empty;
+        public bool DragNDropSuccess { get; set; }
+}
 }

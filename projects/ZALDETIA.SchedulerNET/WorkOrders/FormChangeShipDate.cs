@@ -35,6 +35,12 @@ namespace ZALDETIA.SchedulerNET
             set { lblDate.Text = value; }
         }
 
+        /// <summary>Leaves only the notes (013's shipment editor asks for a communication note on a date already set).</summary>
+        public void HideDateTimePicker()
+        {
+            dtpDate.Visible = lblDate.Visible = false;
+        }
+
         public string FormTitle
         {
             get { return Text; }

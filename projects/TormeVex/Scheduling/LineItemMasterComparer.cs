@@ -1,0 +1,8 @@
+namespace TormeVex.Quotation
+{
+    /// <summary>The column type 013's shipment editor gives its sales order and line number columns, for its list's
+    /// sorter; it holds no members of its own (the sorter compares the columns as text).</summary>
+    public class LineItemMasterComparer
+    {
+    }
+}
