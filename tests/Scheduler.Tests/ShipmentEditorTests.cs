@@ -35,6 +35,11 @@ namespace ZALDETIA.SchedulerNET.Tests
             return ShipmentNames.Contains(Name);
         }
 
+        public override void UpdateWOLoadStatus(WorkOrder WorkOrder, ref bool IsLoaded)
+        {
+            Writes.Add("load " + WorkOrder.WorkOrderNumber + " " + IsLoaded);
+        }
+
         public override void AddSmartShipment(Shipment Shipment, System.Data.SqlClient.SqlConnection Connection)
         {
             Writes.Add("save shipment " + Shipment.Name + ": " + string.Join("; ", Shipment.WorkOrderGroups.Select(g =>
@@ -91,5 +96,45 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
             Assert.Empty(m_oData.Writes);
         }
-    }
+    
+        [Fact]
+        public void LoadAllLoadsTheChosenGroupsWholeQuantity()
+        {
+            m_oData.User.SecurityXML = "<ZALDETIASecurity><MPShpLoadAllQty Value=\"1\" /></ZALDETIASecurity>";
+            using (Form form = NewShipmentWithPickedWorkOrders())
+            {
+                ListView groups = Find<ListView>(form, "lvWorkOrderGroups");
+                groups.Items[0].Selected = groups.Items[2].Selected = true;
+                List<string> said = MessageBoxCloser.Answer(() => groups.ContextMenuStrip.Items["miLoadAll"].PerformClick(), dialog => DialogResult.Yes);
+
+                Assert.Equal(new[] { "Do you want to load all quantity?" }, said);
+                Assert.Equal(new[] { "2", "0", "4" }, groups.Items.Cast<ListViewItem>().Select(i => i.SubItems[4].Text));
+            }
+            Assert.Equal(new[] { "load 5001 2 True", "load 6001 True" }, m_oData.Writes);
+        }
+
+        [Fact]
+        public void ANewDropNumberStartsFromTheChosenGroupsHighestAndIsSavedWithThem()
+        {
+            m_oData.User.SecurityXML = "<ZALDETIASecurity><MPShpDropNumber Value=\"1\" /></ZALDETIASecurity>";
+            using (Form form = NewShipmentWithPickedWorkOrders())
+            {
+                ListView groups = Find<ListView>(form, "lvWorkOrderGroups");
+                groups.Items[0].Selected = groups.Items[2].Selected = true;
+                decimal offered = 0;
+                MessageBoxCloser.Answer(() => groups.ContextMenuStrip.Items["miDropNumber"].PerformClick(), dialog =>
+                {
+                    NumericUpDown drop = Find<NumericUpDown>(dialog, "nudDropNumber");
+                    offered = drop.Value;
+                    drop.Value = 7;
+                    return DialogResult.OK;
+                });
+                Assert.Equal(2, offered);
+
+                Find<TextBox>(form, "txtShipmentName").Text = "Route 9";
+                Find<Button>(form, "btnSave").PerformClick();
+            }
+            Assert.Equal(new[] { "save shipment Route 9: 5002 drop 1 qty 1 windows 1 by Courier; 5001 2 drop 7 qty 2 windows 6 by Truck; 6001 drop 7 qty 4 windows 8 by Truck" }, m_oData.Writes);
+        }
+}
 }
