@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using TormeVex;
 using TormeVex.Quotation;
 using ZALDETIA.ApplicationObject;
@@ -11,6 +12,9 @@ namespace ZALDETIA.GlobalChanges
     {
         public Dictionary<int, GlobalChangeList> Changes { get; set; } = new Dictionary<int, GlobalChangeList>();
         public List<Guid> LineItemMastersToChange { get; set; }
+
+        /// <summary>Whether some answer change is chosen (the test harness's global change windows ask).</summary>
+        public bool HasWorkToDo => Changes.Values.Any(changes => changes.Count > 0);
     }
 
     /// <summary>An alternate's series change: the brand's lines (the listed ones, null: all) move to NewSeries.</summary>
@@ -19,6 +23,9 @@ namespace ZALDETIA.GlobalChanges
         public string NewSeries { get; set; }
         public List<Guid> LineItemMastersToChange { get; set; }
         public int BrandID { get; set; }
+
+        /// <summary>Whether a series to move lines to is chosen.</summary>
+        public bool HasWorkToDo => !string.IsNullOrEmpty(NewSeries);
     }
 }
 

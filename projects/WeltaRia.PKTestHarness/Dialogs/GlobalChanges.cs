@@ -14,20 +14,6 @@ using ZALDETIA.QuoteManagement;
 
 namespace ZALDETIA.GlobalChanges
 {
-    /// <summary>Whether chosen changes have anything to run: some answer change, or a series to move lines to.</summary>
-    public static class GlobalChangeOptionsWork
-    {
-        extension(GlobalChangeOptions options)
-        {
-            public bool HasWorkToDo => options.Changes.Values.Any(changes => changes.Count > 0);
-        }
-
-        extension(GlobalSeriesChangeOptions options)
-        {
-            public bool HasWorkToDo => !string.IsNullOrEmpty(options.NewSeries);
-        }
-    }
-
     /// <summary>
     /// The global change windows of the test harness: a brand of the quote, the answers to change on its lines (question,
     /// new answer; the find and replace window also the answers to find) and whether overridden prices stay.
