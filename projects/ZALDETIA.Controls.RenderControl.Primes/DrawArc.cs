@@ -1,5 +1,7 @@
 using System;
+using System.Collections;
 using System.Drawing;
+using System.Text;
 
 namespace ZALDETIA.Controls.RenderControl.Primes
 {
@@ -7,7 +9,8 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     /// An arc of a circle, running counter-clockwise from StartAngle to EndAngle (degrees from
     /// the +x axis). (X1,Y1) is its start point and (X2,Y2) its end point.
     /// </summary>
-    public partial class DrawArc : ADrawItems
+    [Serializable]
+    public partial class DrawArc : ADrawItems, IDrawItems
     {
         public float CenterX;
         public float CenterY;
@@ -21,6 +24,11 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         public int Group;
         /// <summary>The bounding rectangle, set by whoever calculates it.</summary>
         public RectangleF RectF;
+        /// <summary>The group of the polyline the arc belongs to, its place in the drawing order, its ID and its bill of materials.</summary>
+        public int PolyGroup;
+        public int DrawOrder;
+        public Guid ID;
+        public ArrayList MultiLevelBOM = new ArrayList();
 
         public DrawArc(float CenterX, float CenterY, float Radius, float StartAngle, float EndAngle, float LineWidth, Color LineColor, int LineStyle = 0)
         {
@@ -79,6 +87,19 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         public float StartAngleR { get { return (float)(StartAngle * Math.PI / 180); } }
         public float EndAngleR { get { return (float)(SweepAngle * Math.PI / 180); } }
         public float Width { get { return 2 * Radius; } }
+
+        public override PrimeTypes PrimeType { get { return PrimeTypes.Arc; } }
+
+        /// <summary>An ARC about its centre, counter-clockwise from its start to its end angle; a CIRCLE when it sweeps all round.</summary>
+        public override void DrawThisPrimeDXF(ref StringBuilder sb, string LayerName)
+        {
+            AppendEntity(sb, SweepAngle == 360 ? "CIRCLE" : "ARC", LayerName);
+            AppendValue(sb, 10, CenterX); AppendValue(sb, 20, CenterY); AppendValue(sb, 40, Radius);
+            if (SweepAngle != 360)
+            {
+                AppendValue(sb, 50, StartAngle); AppendValue(sb, 51, EndAngle);
+            }
+        }
 
         /// <summary>An arc from one absolute angle to another, in degrees.</summary>
         public static DrawArc GenerateFromAbsoluteStartEndAngles(float CenterX, float CenterY, float Radius, float StartAngle, float EndAngle, bool Reverse, float LineWidth, Color LineColor, int LineStyle)

@@ -20,10 +20,13 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         /// <summary>The name of the block that draws the dimension (DXF group 2).</summary>
         protected string m_sBlockHandle = string.Empty;
 
+        public override PrimeTypes PrimeType { get { return PrimeTypes.Dimension_line; } }
+
         /// <summary>The line as an aligned DIMENSION entity on the layer: its points, its text at their midpoint.</summary>
-        public virtual void DrawThisPrimeDXF(ref StringBuilder sb, string LayerName)
+        public override void DrawThisPrimeDXF(ref StringBuilder sb, string LayerName)
         {
-            sb.Append("  0\n" + EEntityTypes.DIMENSION + "\n  8\n" + LayerName + "\n  2\n" + m_sBlockHandle + "\n");
+            AppendEntity(sb, EEntityTypes.DIMENSION.ToString(), LayerName);
+            sb.Append("  2\n" + m_sBlockHandle + "\n");
             sb.Append(" 10\n" + X2 + "\n 20\n" + Y2 + "\n 11\n" + (X1 + X2) / 2 + "\n 21\n" + (Y1 + Y2) / 2 + "\n 70\n    0\n");
             sb.Append("  1\n" + DimensionText + "\n 13\n" + X1 + "\n 23\n" + Y1 + "\n 14\n" + X2 + "\n 24\n" + Y2 + "\n");
         }

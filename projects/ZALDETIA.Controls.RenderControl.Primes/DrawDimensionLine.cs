@@ -7,6 +7,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     /// A dimension from (X1,Y1) to (X2,Y2): its text in the given font, size and color, laid out by
     /// its orientation, with or without its extension lines.
     /// </summary>
+    [Serializable]
     public partial class DrawDimensionLine : ADrawItems
     {
         public float X1;

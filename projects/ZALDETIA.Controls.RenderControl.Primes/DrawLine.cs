@@ -1,11 +1,13 @@
 using System;
 using System.Drawing;
+using System.Text;
 
 namespace ZALDETIA.Controls.RenderControl.Primes
 {
     /// <summary>
     /// A straight line from (X1,Y1) to (X2,Y2).
     /// </summary>
+    [Serializable]
     public partial class DrawLine : ADrawItems
     {
         public float X1;
@@ -39,6 +41,15 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         public int ComparePointsTo(DrawLine Other)
         {
             return PrimeHelper.CompareEnds(X1, Y1, X2, Y2, Other.X1, Other.Y1, Other.X2, Other.Y2);
+        }
+
+        public override PrimeTypes PrimeType { get { return PrimeTypes.Line; } }
+
+        /// <summary>A LINE from (X1,Y1) to (X2,Y2).</summary>
+        public override void DrawThisPrimeDXF(ref StringBuilder sb, string LayerName)
+        {
+            AppendEntity(sb, "LINE", LayerName);
+            AppendValue(sb, 10, X1); AppendValue(sb, 20, Y1); AppendValue(sb, 11, X2); AppendValue(sb, 21, Y2);
         }
     }
 }

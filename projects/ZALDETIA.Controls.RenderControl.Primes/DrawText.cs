@@ -1,10 +1,13 @@
+using System;
 using System.Drawing;
+using System.Text;
 
 namespace ZALDETIA.Controls.RenderControl.Primes
 {
     /// <summary>
     /// A text placed at (X,Y) with the given height.
     /// </summary>
+    [Serializable]
     public class DrawText : ADrawItems
     {
         public float X;
@@ -49,6 +52,17 @@ namespace ZALDETIA.Controls.RenderControl.Primes
         public RectangleF GetThisPrimeRect()
         {
             return new RectangleF(X, Y, (Text ?? "").Length * Height * 0.6f, Height);
+        }
+
+        public override PrimeTypes PrimeType { get { return PrimeTypes.Text; } }
+
+        /// <summary>A TEXT at its corner, of its height (a size that does not scale with the drawing is in points, 72 an inch) and angle.</summary>
+        public override void DrawThisPrimeDXF(ref StringBuilder sb, string LayerName)
+        {
+            AppendEntity(sb, "TEXT", LayerName);
+            AppendValue(sb, 10, X); AppendValue(sb, 20, Y); AppendValue(sb, 40, ScaleSize ? Height : Height / 72);
+            sb.Append("  1\n" + Text + "\n");
+            AppendValue(sb, 50, Rotation);
         }
     }
 }

@@ -1,3 +1,4 @@
+using System;
 using System.Collections;
 using System.Drawing;
 
@@ -7,6 +8,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     /// A named layer of primitives; Limits is the rectangle they cover, grown by AddPrime and
     /// recalculated by PrimeHelper.RecalculateLimits.
     /// </summary>
+    [Serializable]
     public partial class LayerContainer
     {
         public string sLayerName = string.Empty;

@@ -1,3 +1,4 @@
+using System;
 using System.Collections;
 using System.Drawing;
 
@@ -6,6 +7,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
     /// <summary>
     /// A drawing: primitives of its own and its layers. Limits covers both.
     /// </summary>
+    [Serializable]
     public class PrimeContainer
     {
         public ArrayList oPrimes = new ArrayList();
@@ -44,5 +46,19 @@ namespace ZALDETIA.Controls.RenderControl.Primes
 
         /// <summary>The ID of the object the container draws.</summary>
         public System.Guid ID;
+
+        /// <summary>The container's name (a DXF export tells its layers apart by it).</summary>
+        public string sName = string.Empty;
+
+        /// <summary>The container, its primitives and its layers, as a string LoadSerialization reads back.</summary>
+        public string GetSerialization()
+        {
+            return ContainerSerialization.Get(this);
+        }
+
+        public void LoadSerialization(string Serialization)
+        {
+            ContainerSerialization.Load(this, Serialization);
+        }
     }
 }

@@ -8,10 +8,11 @@ using ZALDETIA.Controls.RenderControl.Primes;
 namespace ZALDETIA.Controls.RenderControl.DrawDXF
 {
     /// <summary>
-    /// Stand-in for the render control's DXF renderer (not in the first commit): it reads the LINE,
-    /// ARC and CIRCLE entities of a DXF drawing into primes, one layer container per DXF layer.
+    /// The render control's DXF renderer (not in the first commit): it reads the LINE, ARC and
+    /// CIRCLE entities of a DXF drawing into primes, one layer container per DXF layer, and writes
+    /// a drawing's primes as DXF (RenderDXF.Writer.cs).
     /// </summary>
-    public class RenderDXF
+    public partial class RenderDXF
     {
         /// <summary>The drawing as a list holding one PrimeContainer; null when it has no entities.</summary>
         public ArrayList RenderDXFDrawing(StreamReader Reader)

@@ -1,22 +1,28 @@
-// Stand-in for the renderer's prime converter (ZALDETIA.Controls.RenderControl), which the tree
-// does not hold: the serialized drawing format is the renderer's, so it yields no primes and
-// writes none.
+// The renderer's prime converter (ZALDETIA.Controls.RenderControl), which the tree does not hold:
+// a drawing's prime containers in their binary serialized form (the primes' own) and back.
 using System.Collections;
 using System.IO;
+using System.Runtime.Serialization.Formatters.Binary;
 
 namespace ZALDETIA.Controls.RenderControl
 {
     public class PrimeConverter
     {
+        /// <summary>The prime containers the stream holds; null when it holds none (no stream, or an empty one).</summary>
         public ArrayList ConvertStreamToPrimes(Stream primesStream)
         {
-            return new ArrayList();
+            if (primesStream == null || primesStream.Length == 0)
+                return null;
+            primesStream.Position = 0;
+            return (ArrayList)new BinaryFormatter().Deserialize(primesStream);
         }
 
-        /// <summary>The primes in the renderer's serialized form, which it alone knows: an empty stream.</summary>
         public MemoryStream ConvertPrimeToStream(ArrayList primes)
         {
-            return new MemoryStream();
+            MemoryStream stream = new MemoryStream();
+            new BinaryFormatter().Serialize(stream, primes);
+            stream.Position = 0;
+            return stream;
         }
     }
 }

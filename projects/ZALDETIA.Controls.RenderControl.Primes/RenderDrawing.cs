@@ -1,5 +1,6 @@
 // Stand-in for the unit drawing renderer (ZALDETIA.Controls.RenderControl), which the tree does
-// not hold: it keeps the settings and primes it is given and draws nothing.
+// not hold: it keeps the settings and primes it is given and draws nothing. It tells which layers a
+// list of layers shows, as the DXF writer beside it asks.
 using System.Collections;
 using System.Drawing;
 
@@ -15,6 +16,15 @@ namespace ZALDETIA.Controls.RenderControl
 
         public void DrawOnMe(Graphics graphics, int width, int height, bool fitToSize, bool antiAlias)
         {
+        }
+
+        /// <summary>Whether the layer of that name is among the layers (LayerTags) and shown.</summary>
+        public static bool IsLayerVisible(ArrayList Layers, string LayerName)
+        {
+            foreach (LayerTag layer in Layers)
+                if (layer.sName == LayerName)
+                    return layer.fVisible;
+            return false;
         }
     }
 }
