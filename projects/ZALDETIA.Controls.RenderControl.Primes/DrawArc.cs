@@ -7,7 +7,7 @@ namespace ZALDETIA.Controls.RenderControl.Primes
 {
     /// <summary>
     /// An arc of a circle, running counter-clockwise from StartAngle to EndAngle (degrees from
-    /// the +x axis). (X1,Y1) is its start point and (X2,Y2) its end point.
+    /// the +x axis). (X1,Y1) is its start point and (X2,Y2) its end point, also as IDrawItems gives them.
     /// </summary>
     [Serializable]
     public partial class DrawArc : ADrawItems, IDrawItems
