@@ -735,7 +735,7 @@ namespace WeltaRia.DECGraphic.Steps
             AcceptAndCopyBackgroundResults results = (AcceptAndCopyBackgroundResults)waitWindow.Result;
             bool wasBookedTemp = false;
             SpecialOrderStatus specialOrderStatus = SpecialOrderStatus.None;
-            string error = ConfigurationSessionHelper.SetNextLIM(results.NextLIM, true, ref wasBookedTemp, ref specialOrderStatus, SubconfiguratorContextInformation != null, m_strTopInfo);
+            string error = ConfigurationSessionHelper.SetNextLIM(results.NextLIM, true, out wasBookedTemp, out specialOrderStatus, SubconfiguratorContextInformation != null, m_strTopInfo);
             if (!string.IsNullOrWhiteSpace(error))
             {
                 tbTopInfo.Text = error;
@@ -879,7 +879,7 @@ namespace WeltaRia.DECGraphic.Steps
             returnVal.NextLIM.RemoveOverriddenCustomerPricing();
 
             string toDisplayIfInvalidWinIDs = null;
-            returnVal.NextWindowGroup = ConfigurationSessionHelper.ConvertExistingLIMToWG(_configInfo, returnVal.NextLIM, true, ref toDisplayIfInvalidWinIDs);
+            returnVal.NextWindowGroup = ConfigurationSessionHelper.ConvertExistingLIMToWG(_configInfo, returnVal.NextLIM, true, out toDisplayIfInvalidWinIDs);
             if (!string.IsNullOrWhiteSpace(toDisplayIfInvalidWinIDs))
             {
                 // Invalid window IDs are raised as an exception. The threaded dialog reports it

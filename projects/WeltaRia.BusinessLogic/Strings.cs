@@ -68,6 +68,8 @@ namespace WeltaRia.BusinessLogic.Resources
 
         public static string StackingPointsAreNotUsedForThisMullingWorkflow { get { return ResourceManager.GetString("StackingPointsAreNotUsedForThisMullingWorkflow"); } }
 
+        public static string RequiredMullingQuestions { get { return ResourceManager.GetString("RequiredMullingQuestions"); } }
+
         public static string TheFavoriteDoesNotExist { get { return ResourceManager.GetString("TheFavoriteDoesNotExist"); } }
 
         public static string TheFavoritesBrandIsNotAvailable { get { return ResourceManager.GetString("TheFavoritesBrandIsNotAvailable"); } }

@@ -7,6 +7,7 @@ namespace WeltaRia
         {
             Standard,
             Mull,
+            WindowsetMode, WindowMode,
         }
 
         public AWindowGroup WindowGroup { get; set; }

@@ -8,5 +8,6 @@ namespace WeltaRia
         SideBySideStacking,
         StainedGlass,
         OnlyStainedGlass = StainedGlass,
+        DecStepsMode,
     }
 }

@@ -18,6 +18,7 @@ using TormeVex.PerformanceData;
 
 namespace WeltaRia.DECGraphic.Steps.Questions
 {
+	using Point = System.Windows.Point; // the model's WeltaRia.Point would be found first
 	/// <summary>
 	/// Interaction logic for StepsDiffersMultiChoiceUnitWithAnswer.xaml
 	/// </summary>
@@ -186,7 +187,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
                     // The hard stop icon is shown only on units that are still open. A locked unit
                     // is not flagged even if its stop type is Hard.
                     if ((!breakoutQuestion.IsLocked) && (breakoutQuestion.StopType == 
-                        StopTypeEnum.Hard))
+                        StopTypeEnum.e_HardStop))
                     {
                         answerControl.AddIcon(ImageTypes.HardStop, null);
                     }

@@ -7,6 +7,7 @@ namespace WeltaRia.BusinessLogic
         FinishAndNext,
         FinishAndNew,
         FinishAndCopy,
+        Accept = FinishAndExit, AcceptAndNext = FinishAndNext, AcceptAndCopy = FinishAndCopy,
         LINE_ITEM,
     }
 }

@@ -329,7 +329,7 @@ namespace WeltaRia.BusinessLogic
         /// one when there is more than one.
         /// </summary>
         public static List<MullingActions> DetermineAllowedMullingActions(AWindowGroup windowGroup, bool wasBooked, bool addingStandard,
-            bool addingWindowSetStandard, bool rotated, bool longCheck = false, MullingWorkflows[] allowedMullingWorkflows = null, int tokenID = 0)
+            bool addingWindowSetStandard, bool rotated, bool longCheck = false, IEnumerable<MullingWorkflows> allowedMullingWorkflows = null, int tokenID = 0)
         {
             var actions = new List<MullingActions>();
             if (wasBooked || addingStandard || addingWindowSetStandard || rotated ||

@@ -121,6 +121,7 @@ namespace WeltaRia.BusinessLogic
                     if (parameters.WindowVisualIndicators != null && parameters.WindowVisualIndicators.TryGetValue(holder.Key, out indicator))
                     {
                         sub.QuestionText = indicator.Indicator + ": " + sub.QuestionText;
+                        sub.DiffersVisualIndicator = indicator.Indicator;
                     }
 
                     info.SubQuestions.Add(sub);

@@ -5,7 +5,7 @@ using WeltaRia.Data;
 namespace WeltaRia.BusinessLogic
 {
     /// <summary>The steps a steps configurator walks the user through.</summary>
-    public static class StepHelper
+    public static partial class StepHelper
     {
         /// <summary>
         /// The steps of the step set, in their display order, each with the shown questions it names

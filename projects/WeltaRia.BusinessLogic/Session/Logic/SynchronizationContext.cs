@@ -6,5 +6,6 @@ namespace WeltaRia.BusinessLogic
         ChangeSelection,
         SyncCloned,
         Transformation,
+        Service,
     }
 }

@@ -8,7 +8,7 @@ namespace WeltaRia.BusinessLogic
     /// answered with its section and the answer chosen, a snapshot of the group on a cloned data
     /// access, and which differences (price, Q&amp;A, drawing, sizes) to predict.
     /// </summary>
-    public class AnswerPredictionParameters
+    public partial class AnswerPredictionParameters
     {
         public CustomerPricingOutput CurrentAnswerPricing { get; set; }
         public List<AnswerTag> AnswerList { get; set; }

@@ -1,7 +1,7 @@
 namespace WeltaRia.BusinessLogic
 {
     /// <summary>A window set being stacked beside the window group's units, at the mulling sites chosen.</summary>
-    public class SideBySideStackingParams
+    public partial class SideBySideStackingParams
     {
         public SideBySideStackingParams(AWindowGroup windowGroup, AWindowset newWindowset, MullingSiteList mullingSites, bool copyingUnit)
         {

@@ -11,7 +11,7 @@ namespace WeltaRia.BusinessLogic
     }
 
     /// <summary>An active step and the questions it shows.</summary>
-    public class StepInformation
+    public partial class StepInformation
     {
         public int ID { get; set; }
         public string Name { get; set; }

@@ -1,0 +1,21 @@
+namespace WeltaRia.DECGraphic.DecGraphicResources
+{
+    /// <summary>The DEC graphic steps' display texts (Strings.resx).</summary>
+    public class Strings
+    {
+        private static readonly System.Resources.ResourceManager ResourceManager =
+            new System.Resources.ResourceManager("WeltaRia.DECGraphic.DecGraphicResources.Strings", typeof(Strings).Assembly);
+
+        public static string CustomAlignmentQuestion { get { return ResourceManager.GetString("CustomAlignmentQuestion"); } }
+
+        public static string DisabledMullButtonMessage { get { return ResourceManager.GetString("DisabledMullButtonMessage"); } }
+
+        public static string NoAdditionalUnitsCanBeMulled { get { return ResourceManager.GetString("NoAdditionalUnitsCanBeMulled"); } }
+
+        public static string NoAdditionalUnitsCanBeMulledAtThisLocation { get { return ResourceManager.GetString("NoAdditionalUnitsCanBeMulledAtThisLocation"); } }
+
+        public static string ThreadedDialogCopyingUnitCaption { get { return ResourceManager.GetString("ThreadedDialogCopyingUnitCaption"); } }
+
+        public static string ThreadedDialogCopyingUnitText { get { return ResourceManager.GetString("ThreadedDialogCopyingUnitText"); } }
+    }
+}
