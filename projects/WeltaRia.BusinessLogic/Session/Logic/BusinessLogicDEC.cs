@@ -338,6 +338,7 @@ namespace WeltaRia.BusinessLogic
                 return actions;
             }
 
+            if (windowGroup.MullingWorkflow == MullingWorkflows.DecStepsMode) return DetermineDecStepsMullingActions(windowGroup);
             actions.Add(MullingActions.AddUnit);
             actions.Add(MullingActions.AddCopyOfUnit);
             if (windowGroup.WindowSets.Any(ws => ws.Windows.Count > 1))

@@ -43,6 +43,23 @@ namespace WeltaRia.BusinessLogic
     public partial class BusinessLogicDEC
     {
         /// <summary>How the group's units are mulled: the group's own mulling workflow (the user and debug mode change nothing).</summary>
+        /// <summary>
+        /// The mulling actions of the DEC steps (their mulling options dialog's): a new unit mulled
+        /// on, a copy of a unit synced to it, a copy of one window when a unit holds several, and a
+        /// whole copy of a unit.
+        /// </summary>
+        private static List<MullingActions> DetermineDecStepsMullingActions(AWindowGroup windowGroup)
+        {
+            var actions = new List<MullingActions> { MullingActions.MullItAll, MullingActions.SyncAndMullWindowSetToThis };
+            if (windowGroup.WindowSets.Any(ws => ws.Windows.Count > 1))
+            {
+                actions.Add(MullingActions.MullAndCopySingleUnit);
+            }
+
+            actions.Add(MullingActions.MullAndCopyWindowSetWhole);
+            return actions;
+        }
+
         public static MullingWorkflows GetMullingWorkflow(AWindowGroup windowGroup, ZALDETIA.User.clsUser user, bool debug)
         {
             return windowGroup.MullingWorkflow;
