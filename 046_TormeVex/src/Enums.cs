@@ -598,6 +598,7 @@ namespace TormeVex
         // 013's shipment editor loads sash orders one by one, as windows; Default is its starting value.
         Sash,
         Default,
+        DEC,
         WinDoor = WindowAndDoor,
         Window = WindowAndDoor,
         Services = ServiceOrder,

@@ -18,6 +18,9 @@ namespace WeltaRia
         GlobalChangeAfterEditWorkFlow = 32,
         CWSavingsRulesAfterEditChangesWorkFlow = 64,
         TestScriptCreateLine = 128,
+        DecMode = 256,
+        DecStepsMode = 512,
+        SubconfiguratorMulling = 1024,
     }
 
     /// <summary>A change the user made to a question's answer, suggested again to a later workflow.</summary>

@@ -329,7 +329,7 @@ namespace WeltaRia.BusinessLogic
         /// one when there is more than one.
         /// </summary>
         public static List<MullingActions> DetermineAllowedMullingActions(AWindowGroup windowGroup, bool wasBooked, bool addingStandard,
-            bool addingWindowSetStandard, bool rotated, bool longCheck = false, MullingWorkflows[] allowedMullingWorkflows = null, int tokenID = 0)
+            bool addingWindowSetStandard, bool rotated, bool longCheck = false, IEnumerable<MullingWorkflows> allowedMullingWorkflows = null, int tokenID = 0)
         {
             var actions = new List<MullingActions>();
             if (wasBooked || addingStandard || addingWindowSetStandard || rotated ||
@@ -338,6 +338,7 @@ namespace WeltaRia.BusinessLogic
                 return actions;
             }
 
+            if (windowGroup.MullingWorkflow == MullingWorkflows.DecStepsMode) return DetermineDecStepsMullingActions(windowGroup);
             actions.Add(MullingActions.AddUnit);
             actions.Add(MullingActions.AddCopyOfUnit);
             if (windowGroup.WindowSets.Any(ws => ws.Windows.Count > 1))
