@@ -201,12 +201,6 @@ namespace ZALDETIA.SchedulerNET
                 .ToDictionary(r => Convert.ToInt32(r["WorkOrderGroupID"]), r => Convert.ToInt32(r["AssemblyCount"]));
         }
 
-        /// <summary>The parent branch of the branch (the branch itself when it has none and Self).</summary>
-        public virtual int GetParentBranchID(int BranchID, bool Self)
-        {
-            return Convert.ToInt32(Scalar("GetParentBranchID", "@BranchID", BranchID, "@Self", Self) ?? 0);
-        }
-
         public virtual int GetParentBranchIDByQuoteID(Guid QuoteID)
         {
             return Convert.ToInt32(Scalar("GetParentBranchIDByQuoteID", "@QuoteID", QuoteID) ?? 0);
