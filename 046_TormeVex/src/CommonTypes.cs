@@ -217,6 +217,7 @@ namespace TormeVex
         ContextMenu = 31,
         ScrollViewer = 32,
         WrapPanel = 33,
-        RadioButton = 34
+        RadioButton = 34,
+        GlobalForm = 35
     }
 }

@@ -595,6 +595,7 @@ namespace TormeVex
         ConfigureExisting,
         SeldaVex,
         Wood,
+        TouchQuoteForWindowsConfigurator,
         WinDoor = WindowAndDoor,
         Window = WindowAndDoor,
         Services = ServiceOrder,
@@ -979,6 +980,7 @@ namespace TormeVex
         NoProductMatchesFoundMatchingChanges,
         QuestionAnswerNotReflectedOnAllProducts,
         TRIED_AND_PASSED_BUT_WAS_NOT_USED,
+        NoConfigurationAttempted,
         Success = Successful,
     };
     

@@ -9,7 +9,7 @@ namespace TormeVex
     /// The WPF window the client's WPF screens derive from (163's favorites window; 239's and 272's XAML name it too):
     /// it takes its icon from a Windows Forms icon, as the forms that open it have one.
     /// </summary>
-    public class WPFWindowWrapper : Window
+    public partial class WPFWindowWrapper : Window
     {
         /// <summary>Gives this window the Windows Forms icon.</summary>
         public void SetIconFromWinFormsIcon(System.Drawing.Icon icon)

@@ -10,5 +10,8 @@ namespace WeltaRia
         On,
         Purchase,
         Regular,
+        NewLineAllProducts,
+        EditExistingLine,
+        CopyLine,
     }
 }

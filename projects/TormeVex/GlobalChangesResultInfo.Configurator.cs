@@ -5,7 +5,7 @@ namespace TormeVex
     {
         public string Name { get; set; }
         public string ReplacementValue { get; set; }
-        public GlobalChangeResult Result { get; set; }
+        public GlobalChangeResult ResultCode { get; set; }
         public string Message { get; set; }
         public string ReplacementAnswerValue { get; set; }
         public bool TreatAsPreference { get; set; }

@@ -18,7 +18,7 @@ namespace TormeVex
             {
                 Name = Name,
                 ReplacementValue = ReplacementValue,
-                Result = Result,
+                ResultCode = Result,
                 Message = Message,
                 ReplacementAnswerValue = ReplacementAnswerValue,
                 TreatAsPreference = TreatAsPreference

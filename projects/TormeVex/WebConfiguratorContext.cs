@@ -29,5 +29,6 @@ namespace TormeVex
         WebBrabeRen,
         ViewerPKIQ,
         ParadigmKnowledgebook,
+        WindowView,
     }
 }

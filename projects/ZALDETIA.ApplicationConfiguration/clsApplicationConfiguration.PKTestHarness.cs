@@ -21,6 +21,10 @@ namespace ZALDETIA.ApplicationConfiguration
         public bool DiscountCodesVisible { get; private set; }
         public bool ShowPricingTabOnPreferencesForm { get; private set; }
         public bool ShowBuildMore { get; private set; }
+        /// <summary>The touch quote assessments: a configured line's assessment opens read-only.</summary>
+        public bool TouchQuoteAssessmentsAreReadOnlyOnceConfigured { get; private set; }
+        /// <summary>The touch quote assessments: the user may hide the customer price.</summary>
+        public bool AllowHideCustomerPricing { get; private set; }
 
         private void ProcessPKTestHarnessSetting(string Name, string sValue, bool bValue)
         {
@@ -41,6 +45,8 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "DiscountCodesVisible": DiscountCodesVisible = bValue; break;
                 case "ShowPricingTabOnPreferencesForm": ShowPricingTabOnPreferencesForm = bValue; break;
                 case "ShowBuildMore": ShowBuildMore = bValue; break;
+                case "TouchQuoteAssessmentsAreReadOnlyOnceConfigured": TouchQuoteAssessmentsAreReadOnlyOnceConfigured = bValue; break;
+                case "AllowHideCustomerPricing": AllowHideCustomerPricing = bValue; break;
                 default: ProcessFavoritesSetting(Name, sValue, bValue); break;
             }
         }

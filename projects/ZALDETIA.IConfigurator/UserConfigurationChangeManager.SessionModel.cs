@@ -18,6 +18,8 @@ namespace WeltaRia
         GlobalChangeAfterEditWorkFlow = 32,
         CWSavingsRulesAfterEditChangesWorkFlow = 64,
         TestScriptCreateLine = 128,
+        /// <summary>The answers of a touch quote assessment that may be applied to the quote's other checked lines (272).</summary>
+        TouchQuoteForWindowsAssessment = 256,
     }
 
     /// <summary>A change the user made to a question's answer, suggested again to a later workflow.</summary>

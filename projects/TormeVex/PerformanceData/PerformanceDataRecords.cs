@@ -38,6 +38,7 @@ namespace TormeVex.PerformanceData
         CreateAlternate,
         WebCreateNewQuote,
         WebCopyQuote,
+        GlobalChangesThread,
     }
 
     /// <summary>Where the program's performance records go; no recording is done while it is unset.</summary>

@@ -68,6 +68,9 @@ namespace WeltaRia.PKTestHarness.Resources
         internal static string StubLineDescriptionFromClipboard { get { return ResourceManager.GetString("StubLineDescriptionFromClipboard"); } }
         internal static string StubLineDescriptionFromFile { get { return ResourceManager.GetString("StubLineDescriptionFromFile"); } }
         internal static string StubLineDescriptionFromTestCase { get { return ResourceManager.GetString("StubLineDescriptionFromTestCase"); } }
+        internal static string TQChangedLines { get { return ResourceManager.GetString("TQChangedLines"); } }
+        internal static string TQConfigure { get { return ResourceManager.GetString("TQConfigure"); } }
+        internal static string TQStackedUnits { get { return ResourceManager.GetString("TQStackedUnits"); } }
         internal static string TQ4WinOSCopyTheLastLine { get { return ResourceManager.GetString("TQ4WinOSCopyTheLastLine"); } }
         internal static string TerminalServicesStartupFailureMessage { get { return ResourceManager.GetString("TerminalServicesStartupFailureMessage"); } }
         internal static string TestCaseHasNoBom { get { return ResourceManager.GetString("TestCaseHasNoBom"); } }

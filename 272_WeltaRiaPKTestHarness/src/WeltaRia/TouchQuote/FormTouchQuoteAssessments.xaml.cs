@@ -325,7 +325,7 @@ namespace WeltaRia.TouchQuote
             // the same emptiness check.
             if (oConfigurations == null || oConfigurations.Count == 0 || oConfigurations.Select(x => x.Products).ToList().Count == 0)
             {
-                await ShowMessageBoxAsync(ParadigmPlus.PKTestHarness.Resources.Strings.NoAvailableProductsForAssessments, System.Windows.Forms.MessageBoxButtons.OK);
+                await ShowMessageBoxAsync(WeltaRia.PKTestHarness.Resources.Strings.NoAvailableProductsForAssessments, System.Windows.Forms.MessageBoxButtons.OK);
                 // Outside Standalone the window cannot do anything without products, so it closes
                 // after the message.
                 if (ApplicationContext != TouchQuoteAssessmentsContext.Standalone)
@@ -466,7 +466,7 @@ namespace WeltaRia.TouchQuote
         {
             if (quote == null)
             {
-                await ShowMessageBoxAsync(ParadigmPlus.PKTestHarness.Resources.Strings.FailedToLoadQuote, System.Windows.Forms.MessageBoxButtons.OK);
+                await ShowMessageBoxAsync(WeltaRia.PKTestHarness.Resources.Strings.FailedToLoadQuote, System.Windows.Forms.MessageBoxButtons.OK);
                 return false;
             }
 
@@ -767,7 +767,7 @@ namespace WeltaRia.TouchQuote
 
         public void EditRow(AssessmentTQColumn oTQColumn, clsLineItemMaster oExistingLine, RowDefinition oExistingRow, List<clsLineItemMaster> AdditionalCheckedLines, bool mullingWorkflow)
         {
-            SiteBackgroundOperationMessage(ParadigmPlus.PKTestHarness.Resources.Strings.InitializingAssessment);
+            SiteBackgroundOperationMessage(WeltaRia.PKTestHarness.Resources.Strings.InitializingAssessment);
             ConfiguratorReturnedLine = null;
             ConfiguratorReturnedException = null;
             BackgroundWorker oBWEditLine = new BackgroundWorker();
@@ -826,7 +826,7 @@ namespace WeltaRia.TouchQuote
                 // lines are checked.
                 if (!(oParams2.ReadOnly) && oAdditionalLines != null && oAdditionalLines.Count > 0)
                 {
-                    oCallConfigurator.UserConfigurationChanges = GlobalChanges.UserConfigurationChangesSessionData.InitializeUserConfigurationChanges(UserConfigurationChangeWorkflows.TouchQuoteForWindowsAssessment, AppObject, m_oQuote, true);
+                    oCallConfigurator.UserConfigurationChanges = ZALDETIA.GlobalChanges.UserConfigurationChangesSessionData.InitializeUserConfigurationChanges(UserConfigurationChangeWorkflows.TouchQuoteForWindowsAssessment, AppObject, m_oQuote, true);
                 }
 
                 if (oCallConfigurator.CallConfiguratorEditLineItemMaster(oParams2))
@@ -876,7 +876,7 @@ namespace WeltaRia.TouchQuote
                         AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.GlobalChangesThread, true, ConfiguratorTypes.TouchQuoteForWindowsConfigurator, 1, false);
 
                     ucSignificantOperation oSitedControl = new ucSignificantOperation(FormStyles, ApplicationStopwatch);
-                    oSitedControl.SetCurrentState(ParadigmPlus.PKTestHarness.Resources.Strings.ApplyingCrossLineConfiguration);
+                    oSitedControl.SetCurrentState(WeltaRia.PKTestHarness.Resources.Strings.ApplyingCrossLineConfiguration);
                     SiteModalUserControl(oSitedControl);
 
                    
@@ -887,7 +887,7 @@ namespace WeltaRia.TouchQuote
                     // through UpdateApplyGlobalChangeThreadedDialog.
                     await Task.Run(() =>
                     {
-                        GlobalChanges.GCNewWorkFlow oWorkFlow = new GlobalChanges.GCNewWorkFlow();
+                        ZALDETIA.GlobalChanges.GCNewWorkFlow oWorkFlow = new ZALDETIA.GlobalChanges.GCNewWorkFlow();
                         oWorkFlow.Initialize(m_oQuote, m_oProgrammingPoints, AppObject);
                         results = oWorkFlow.GlobalChangesAfterEditWorkflowForAssessment(oEditedLIM, oUserChanges.GetSuggestedChanges(UserConfigurationChangeWorkflows.TouchQuoteForWindowsAssessment), oAdditionalLinesToApply, GetCallConfigurator(IntPtr.Zero, m_oQuote), out oChangedLIMs, UpdateApplyGlobalChangeThreadedDialog, oSitedControl, CustomerDiscount);
                     });
@@ -930,7 +930,7 @@ namespace WeltaRia.TouchQuote
         void UpdateApplyGlobalChangeThreadedDialog(int Index, int Max, int LineNumber, object State)
         {
             ucSignificantOperation oControl = (ucSignificantOperation)State;
-            oControl.SetCurrentState(string.Format(ParadigmPlus.PKTestHarness.Resources.Strings.ApplyingGlobalChangesToLine, LineNumber, Index, Max));
+            oControl.SetCurrentState(string.Format(WeltaRia.PKTestHarness.Resources.Strings.ApplyingGlobalChangesToLine, LineNumber, Index, Max));
         }
 
         private async void btnNewObject_Click(object sender, RoutedEventArgs e)
@@ -952,7 +952,7 @@ namespace WeltaRia.TouchQuote
                     }
                     else
                     {
-                        System.Windows.Forms.DialogResult eResult = await ShowMessageBoxAsync(ParadigmPlus.PKTestHarness.Resources.Strings.TQ4WinOSCopyTheLastLine, System.Windows.Forms.MessageBoxButtons.YesNoCancel);
+                        System.Windows.Forms.DialogResult eResult = await ShowMessageBoxAsync(WeltaRia.PKTestHarness.Resources.Strings.TQ4WinOSCopyTheLastLine, System.Windows.Forms.MessageBoxButtons.YesNoCancel);
                         // Yes copies the previous line, No starts a blank line, and Cancel does
                         // nothing.
                         if (eResult != System.Windows.Forms.DialogResult.Cancel)
@@ -1091,7 +1091,7 @@ namespace WeltaRia.TouchQuote
 
         private void RunAssessmentConfiguratorForMulledLine(clsLineItemMaster oExistingLine, bool editMulledUnit)
         {
-            SiteBackgroundOperationMessage(ParadigmPlus.PKTestHarness.Resources.Strings.InitializingAssessment);
+            SiteBackgroundOperationMessage(WeltaRia.PKTestHarness.Resources.Strings.InitializingAssessment);
             ConfiguratorReturnedLine = null;
             ConfiguratorReturnedException = null;
             BackgroundWorker oBWEditLine = new BackgroundWorker();
@@ -1102,7 +1102,7 @@ namespace WeltaRia.TouchQuote
 
         private void RunAssessmentConfiguratorForNewLine(bool CopyFromPrevousLine, bool ClearDimensionsAndLocation, bool mullingWorkflow, int brandId)
         {
-            SiteBackgroundOperationMessage(ParadigmPlus.PKTestHarness.Resources.Strings.InitializingAssessment);
+            SiteBackgroundOperationMessage(WeltaRia.PKTestHarness.Resources.Strings.InitializingAssessment);
             ConfiguratorReturnedLine = null;
             ConfiguratorReturnedException = null;
             BackgroundWorker oBWNewLine = new BackgroundWorker();
@@ -1371,7 +1371,7 @@ namespace WeltaRia.TouchQuote
                 }
                 else
                 {
-                    System.Windows.Forms.DialogResult oUserResult = await ShowMessageBoxAsync(ParadigmPlus.PKTestHarness.Resources.Strings.PromptConfirmCancelChanges, System.Windows.Forms.MessageBoxButtons.YesNo);
+                    System.Windows.Forms.DialogResult oUserResult = await ShowMessageBoxAsync(WeltaRia.PKTestHarness.Resources.Strings.PromptConfirmCancelChanges, System.Windows.Forms.MessageBoxButtons.YesNo);
                     if (oUserResult != System.Windows.Forms.DialogResult.Yes)
                     {
                         bContinueClosing = false;

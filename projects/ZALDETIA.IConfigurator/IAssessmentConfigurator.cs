@@ -1,0 +1,8 @@
+namespace WeltaRia
+{
+    /// <summary>The assessment configurator's control while sited in the host; the host cancels it when it closes (272).</summary>
+    public interface IAssessmentConfigurator
+    {
+        void DoCancel();
+    }
+}
