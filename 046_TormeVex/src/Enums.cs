@@ -599,6 +599,7 @@ namespace TormeVex
         Sash,
         Default,
         DEC,
+        TouchQuoteForWindowsConfigurator,
         WinDoor = WindowAndDoor,
         Window = WindowAndDoor,
         Services = ServiceOrder,
@@ -983,6 +984,7 @@ namespace TormeVex
         NoProductMatchesFoundMatchingChanges,
         QuestionAnswerNotReflectedOnAllProducts,
         TRIED_AND_PASSED_BUT_WAS_NOT_USED,
+        NoConfigurationAttempted,
         Success = Successful,
     };
     

@@ -21,6 +21,8 @@ namespace WeltaRia
         DecMode = 256,
         DecStepsMode = 512,
         SubconfiguratorMulling = 1024,
+        /// <summary>The answers of a touch quote assessment that may be applied to the quote's other checked lines (272).</summary>
+        TouchQuoteForWindowsAssessment = 2048,
     }
 
     /// <summary>A change the user made to a question's answer, suggested again to a later workflow.</summary>

@@ -39,6 +39,7 @@ namespace TormeVex.PerformanceData
         WebCreateNewQuote,
         WebCopyQuote,
         DecInfoLink,
+        GlobalChangesThread,
     }
 
     /// <summary>Where the program's performance records go; no recording is done while it is unset.</summary>
