@@ -440,6 +440,8 @@ namespace WeltaRiaEditor
         NonRestConfigurationOption,
         All,
         KeyCode,
+        Binary,
+        Combo,
         Text = FreeText,
         List = MultiChoiceText,
         FreeFormNumeric = FreeNumeric,

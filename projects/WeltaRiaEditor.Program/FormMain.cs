@@ -581,7 +581,7 @@ namespace WeltaRiaEditor
             });
         }
         private void mnuTemplatesEntryDoorSetupCallSizeGroups_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuTemplatesEntryDoorSetupQuestions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTemplatesEntryDoorSetupQuestions_Click(object sender, EventArgs e) { ShowScreen(() => new FormEntryDoorQuestionAssignment()); }
         private void mnuTemplatesEntryDoorSlabDefinitions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void MnuTemplatesExtensibleMullQuestions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTemplatesGrilles_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }

@@ -14,7 +14,6 @@ namespace ZALDETIA.DataAccess { }
 namespace EditorClassLibrary { }
 namespace WeltaRiaEditor.EditorClassLibrary { }
 namespace ZALDETIA.EditorClassLibrary { }
-namespace ErrorHandler { }
 namespace TormeVex.ExtensionMethods { }
 namespace TormeVex.Geometry3D { }
 namespace WeltaRiaEditor.Interfaces { }

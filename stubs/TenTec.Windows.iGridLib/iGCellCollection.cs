@@ -1,7 +1,7 @@
 // Stand-in for 10Tec iGrid's cells (see iGrid.cs), found by row and column index.
 namespace TenTec.Windows.iGridLib
 {
-    public class iGCellCollection
+    public partial class iGCellCollection
     {
         private readonly iGrid m_oOwner;
 

@@ -33,6 +33,7 @@ namespace TenTec.Windows.iGridLib
         public string Key
         {
             get { return m_oColumn.Name; }
+            set { m_oColumn.Name = value; }
         }
 
         /// <summary>The column's place as shown, which the user's reordering changes.</summary>

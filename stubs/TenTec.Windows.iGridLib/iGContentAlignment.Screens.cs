@@ -4,6 +4,7 @@ namespace TenTec.Windows.iGridLib
 {
     public enum iGContentAlignment
     {
-        MiddleCenter
+        MiddleCenter,
+        MiddleLeft
     }
 }

@@ -10,9 +10,9 @@ namespace TenTec.Windows.iGridLib
 
         public iGControlPaintAppearance Appearance { get; set; }
 
-        public int HotTrackFlags { get; set; }
+        public iGHdrHotTrackFlags HotTrackFlags { get; set; }
 
-        public int HotTrackFlagsXPStyles { get; set; }
+        public iGHdrHotTrackFlags HotTrackFlagsXPStyles { get; set; }
 
         public bool HotTracking { get; set; }
 

@@ -33,7 +33,7 @@ namespace TenTec.Windows.iGridLib
             Cols = new iGColCollection(this);
             Rows = new iGRowCollection(this);
             SelectedRows = new iGSelectedRowsCollection(this);
-            DefaultCol = new iGColPattern();
+            DefaultCol = new iGColPattern { CellStyle = new iGCellStyle(false) };
         }
 
         public event iGAfterCommitEditEventHandler AfterCommitEdit;

@@ -145,13 +145,34 @@ namespace WeltaRiaEditor.Program.Tests
             typeof(EditorAppObject).GetProperty("ChangeControl").SetValue(editor, new WeltaRiaEditor.TemplatesLogicCore.PKChangeControl(1, Guid.NewGuid(), "demo", editor.DataAccess));
             editor.Brands = new TormeVex.Brands.BrandList { new TormeVex.Brands.Brand() };
             editor.HFBrands = new TormeVex.Brands.BrandList();
+            // The screens that take no app object read the one FormMain's load made.
+            FieldInfo instance = typeof(EditorAppObject).GetField("_EditorAppObject", BindingFlags.NonPublic | BindingFlags.Static);
+            instance.SetValue(null, editor);
+            Guid sidelite = Guid.NewGuid();
+            dataAccess.Answers["LoadAllQuestionGroups"] = new FullQuestionGroupList { new FullQuestionGroup { Questions = new FullQuestionList { new FullQuestion { QuestionID = sidelite, BackendName = "Sidelite", QuestionType = QuestionTypes.Binary } } } };
             FormMain form = OpenInMemory(editor);
             ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
             var opened = new List<string>();
-            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "menuItemPricingAttributes", "mnuChangeControlComments", "mnuViewChangesHistory", "mnuPricingProfilesManagement" })
+            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "menuItemPricingAttributes", "mnuTemplatesEntryDoorSetupQuestions", "mnuChangeControlComments", "mnuViewChangesHistory", "mnuPricingProfilesManagement" })
                 MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f =>
                 {
                     opened.Add(f.GetType().Name);
+                    // Entry door questions: the tree's question assigned to the slab, first in order, and saved.
+                    if (f is FormEntryDoorQuestionAssignment)
+                    {
+                        f.BeginInvoke((Action)(() =>
+                        {
+                            TreeView questions = (TreeView)f.Controls.Find("trvQuestions", true)[0];
+                            questions.SelectedNode = questions.Nodes[0].Nodes[0];
+                            ((Button)f.Controls.Find("btnRight", true)[0]).PerformClick();
+                            var grid = (TenTec.Windows.iGridLib.iGrid)f.Controls.Find("iGrid1", true)[0];
+                            grid.Rows[0].Cells["ct"].Value = EntryDoorQuestionCategories.Slab;
+                            grid.Rows[0].Cells["or"].Value = 1;
+                            ((Button)f.Controls.Find("btnSave", true)[0]).PerformClick();
+                            f.DialogResult = DialogResult.Cancel;
+                        }));
+                        return DialogResult.None;
+                    }
                     // Pricing Attributes' Add opens a new table, saved once it has a name.
                     if (f is PricingByGroup)
                     {
@@ -176,7 +197,10 @@ namespace WeltaRiaEditor.Program.Tests
                     ((Button)f.Controls.Find("btnSave", true)[0]).PerformClick();
                     return DialogResult.OK;
                 });
-            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "PricingByGroup", "PricingCodes", "FormChangeControlComments", "FormChangeControlViewHistory", "FormPricingProfileManagement" }, opened);
+            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "PricingByGroup", "PricingCodes", "FormEntryDoorQuestionAssignment", "MessageBoxForm", "FormChangeControlComments", "FormChangeControlViewHistory", "FormPricingProfileManagement" }, opened);
+            var assigned = (EntryDoorQuestionAssignmentList)dataAccess.Calls.Single(c => c.MethodName == "SaveEntryDoorQuestionAssignments").Args[0];
+            Assert.Equal((sidelite, EntryDoorQuestionCategories.Slab, 1), (assigned.Single().QuestionID, assigned.Single().Category, assigned.Single().DefinitionOrder));
+            instance.SetValue(null, null);
             Assert.Equal("Colors", ((AttributesGroup)dataAccess.Calls.Single(c => c.MethodName == "SaveAttributeGroup").Args[0]).Name);
             Assert.Contains(dataAccess.Calls, c => c.MethodName == "UpdateAttributeRecords");
             Assert.Equal(new object[] { "P7", "Grille apps" }, dataAccess.Calls.Last(c => c.MethodName == "SaveChangeControlComment").Args.Skip(3).ToArray());

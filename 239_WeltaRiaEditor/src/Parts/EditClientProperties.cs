@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using PKTools;
 using ApplicationObject;
-using ErrorHandler;
+using ZALDETIA.Errorhandler;
 using ZALDETIA.BusinessLogic.Helpers;
 using ZALDETIA.ApplicationObject;
 using CommonLibrary;

@@ -127,5 +127,17 @@ namespace WeltaRiaEditor
         internal static string PleaseEnterValidNumberForWidth { get { return Get("PleaseEnterValidNumberForWidth"); } }
         internal static string PleaseEnterValidNumberForHeight { get { return Get("PleaseEnterValidNumberForHeight"); } }
         internal static string ChangingToNewFormatWillWipeOutAnyDescriptionsAndEffectiveDates { get { return Get("ChangingToNewFormatWillWipeOutAnyDescriptionsAndEffectiveDates"); } }
+        internal static string EdsQuestionAssignmentQuestionColumnName { get { return Get("EdsQuestionAssignmentQuestionColumnName"); } }
+        internal static string EdsQuestionAssignmentCategoryColumnName { get { return Get("EdsQuestionAssignmentCategoryColumnName"); } }
+        internal static string EdsQuestionAssignmentMainGlassColumnName { get { return Get("EdsQuestionAssignmentMainGlassColumnName"); } }
+        internal static string EdsQuestionAssignmentDefinitionOrderColumnName { get { return Get("EdsQuestionAssignmentDefinitionOrderColumnName"); } }
+        internal static string EntryDoorQAAssignmentNullCategory { get { return Get("EntryDoorQAAssignmentNullCategory"); } }
+        internal static string EntryDoorQAAssignmentCategoryNotSet { get { return Get("EntryDoorQAAssignmentCategoryNotSet"); } }
+        internal static string EntryDoorQAAssignmentDefinitionOrder { get { return Get("EntryDoorQAAssignmentDefinitionOrder"); } }
+        internal static string EntryDoorQAAssignmentMultipleMainGlass { get { return Get("EntryDoorQAAssignmentMultipleMainGlass"); } }
+        internal static string EntryDoorQAAssignmentDuplicateDefinitionOrder { get { return Get("EntryDoorQAAssignmentDuplicateDefinitionOrder"); } }
+        internal static string EntryDoorQAAssignmentErrors { get { return Get("EntryDoorQAAssignmentErrors"); } }
+        internal static string EntryDoorQAAssignmentWarnings { get { return Get("EntryDoorQAAssignmentWarnings"); } }
+        internal static string EntryDoorQAAssignmentWarningsSave { get { return Get("EntryDoorQAAssignmentWarningsSave"); } }
     }
 }
