@@ -7,9 +7,10 @@ namespace WeltaRiaEditor
         SimpleModel,
         ComplexModel,
         BaseComponent,
-        Complex,
         GenericType,
         Model,
-        Simple
+        // 239's compression and 271's model loader name the two model types so.
+        Complex = ComplexModel,
+        Simple = SimpleModel
     }
 }
