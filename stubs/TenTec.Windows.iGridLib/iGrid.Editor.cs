@@ -1,7 +1,8 @@
 // Members of the iGrid stand-in (see iGrid.cs) that 239's entry door question assignment and
 // nomenclature mapping report call: the current cell's change, the row header, and the settings
 // of a column's cell style that a typed text meets (the drop-down's item of that text, the value
-// type, what an empty text stands for); a drop-down value shows as its item's text.
+// type, what an empty text stands for); a drop-down value shows as its item's text; a check
+// cell's edit toggles its value.
 using System;
 using System.Windows.Forms;
 
@@ -43,6 +44,17 @@ namespace TenTec.Windows.iGridLib
             m_bColStylesHooked = true;
             m_oGrid.CellParsing += OnGridCellParsing;
             m_oGrid.CellFormatting += OnGridCellFormatting;
+            m_oGrid.CellBeginEdit += OnGridCellBeginEdit;
+        }
+
+        /// <summary>A check cell (its own style's type) is not typed in: the edit that begins toggles it, as a click on a box does.</summary>
+        private void OnGridCellBeginEdit(object sender, DataGridViewCellCancelEventArgs e)
+        {
+            DataGridViewCell cell = m_oGrid.Rows[e.RowIndex].Cells[e.ColumnIndex];
+            if (new iGCell(this, cell).Type != iGCellType.Check)
+                return;
+            e.Cancel = true;
+            cell.Value = !(cell.Value is bool && (bool)cell.Value);
         }
 
         private void OnGridCellParsing(object sender, DataGridViewCellParsingEventArgs e)

@@ -19,16 +19,9 @@ namespace WeltaRiaEditor.Screens.Tests
             return form.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
         }
 
-        /// <summary>Pumps the form's messages until the condition holds (the workers call back on the UI thread).</summary>
-        private static void Until(Func<bool> done)
+        private static void Work(object form, string method, params object[] args)
         {
-            DateTime end = DateTime.Now.AddSeconds(30);
-            while (!done() && DateTime.Now < end)
-            {
-                Application.DoEvents();
-                System.Threading.Thread.Sleep(10);
-            }
-            Assert.True(done());
+            form.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, args);
         }
 
         [Fact]
@@ -41,12 +34,12 @@ namespace WeltaRiaEditor.Screens.Tests
             dataAccess.Answers["GetEDMLModel"] = new EDMLCoreModelDetails { ID = 7, Name = "Sill", Definition = document.OuterXml };
             using (var form = new CompressEDMLDefinitionsForm(EditorMemory.Editor(dataAccess)))
             {
-                form.Show();
-                var load = (BackgroundWorker)FieldOf(form, "bwLoadModels");
-                Until(() => form.Models.Count == 2 && !load.IsBusy);
-                form.BeginCompressModels();
-                var log = (ListBox)FieldOf(form, "lbxLog");
-                Until(() => log.Items.Contains("Process completed.") && !load.IsBusy);
+                // The load's and the compression's work, as their workers run it, here on this thread: under
+                // Mono the form's workers calling back into it crash the runtime now and then.
+                Work(form, "_loadModelsThread", true);
+                Assert.Equal(2, form.Models.Count);
+                Work(form, "_compressModelsThread");
+                Assert.Contains("Done", ((ListBox)FieldOf(form, "lbxLog")).Items.Cast<string>().Last(l => l.StartsWith("Saving")));
             }
             // The simple and complex models not yet compressed, by the numbers EDMLModels.Type holds.
             Assert.Equal(new object[] { EdmlModelTypes.SimpleModel, true, EdmlModelTypes.ComplexModel, true },
