@@ -12,7 +12,7 @@ namespace TenTec.Windows.iGridLib
 
         public iGHdrHotTrackFlags HotTrackFlags { get; set; }
 
-        public iGHdrHotTrackFlags HotTrackFlagsXPStyles { get; set; }
+        public int HotTrackFlagsXPStyles { get; set; }
 
         public bool HotTracking { get; set; }
 
