@@ -10,7 +10,7 @@ namespace TenTec.Windows.iGridLib
 
         public iGControlPaintAppearance Appearance { get; set; }
 
-        public int HotTrackFlags { get; set; }
+        public iGHdrHotTrackFlags HotTrackFlags { get; set; }
 
         public int HotTrackFlagsXPStyles { get; set; }
 
