@@ -145,6 +145,9 @@ namespace TenTec.Windows.iGridLib
     public enum iGTreeButtonState
     {
         Hidden,
-        VisibleWhenAppropriate
+        VisibleWhenAppropriate,
+        Visible,
+        Expanded,
+        Collapsed
     }
 }

@@ -7,14 +7,6 @@ using System.Windows.Forms;
 
 namespace TenTec.Windows.iGridLib
 {
-    public enum iGTreeButtonState
-    {
-        Hidden,
-        Visible,
-        Expanded,
-        Collapsed
-    }
-
     /// <summary>The lines the tree column draws between a parent row and its children (the stand-in draws none).</summary>
     public class iGTreeLines
     {
