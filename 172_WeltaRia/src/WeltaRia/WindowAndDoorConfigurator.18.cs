@@ -305,6 +305,13 @@ namespace WeltaRia
             /// </summary>
             public static void Cleanup()
             {
+                // Mono has no kernel32/user32 thread window enumeration: there the open forms this thread made are disposed.
+                if (Environment.OSVersion.Platform != PlatformID.Win32NT)
+                {
+                    foreach (Form form in new List<Form>(System.Linq.Enumerable.Cast<Form>(Application.OpenForms)))
+                        if (!form.InvokeRequired) form.Dispose();
+                    return;
+                }
                 UnsafeNativeMethods.EnumThreadWindows(
                     SafeNativeMethods.GetCurrentThreadId(),
                     new NativeMethods.EnumThreadWindowsCallback(Callback),

@@ -1,0 +1,51 @@
+using System;
+using System.Data.Common;
+using System.IO;
+using System.Reflection;
+using TormeVex;
+using TormeVex.Brands;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.LocalDataAccess;
+
+namespace ZALDETIA.CallOldParadigm.Tests
+{
+    public class CallConfiguratorAppDomainTests
+    {
+        [Fact]
+        public void ANewLineIsMadeByTheConfiguratorInItsOwnAppDomain()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            try
+            {
+                // The brand of the in-domain tests; its version made incremental (not AWX), which takes a domain of its own.
+                typeof(CallConfiguratorTests).GetMethod("ConfiguratorOverABrand", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { folder, pkRoot });
+                clsDataAccess localData = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
+                ConfiguratorStruct version;
+                using (DbConnection connection = localData.GetDBConnection())
+                using (DbCommand command = connection.CreateCommand())
+                {
+                    command.CommandText = "SELECT ConfiguratorID FROM Configurators";
+                    version = localData.GetNewestVersion(new Guid((string)command.ExecuteScalar()));
+                }
+                version.IncrementalPKType = (int)IncrementalPKTypes.Incremental;
+                // The domain's base is the version's working folder, which holds its configurator as installed.
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WeltaRia.Client.dll"), Path.Combine(pkRoot, "WeltaRia.Client.dll"));
+
+                CallConfigurator callConfigurator = new CallConfigurator(version, null, localData, null, Guid.Empty, null, null);
+                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
+                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
+                Assert.Contains("<wid Value=\"12\" />", parameters.LineItemMaster.UnitConfiguration);
+                Assert.Equal("Double Hung, White", parameters.LineItemMaster.LineItems[0].Description);
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
+            }
+        }
+    }
+}
