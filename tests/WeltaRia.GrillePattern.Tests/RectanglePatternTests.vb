@@ -274,6 +274,20 @@ Public Class RectanglePatternTests
     End Sub
 
     <Fact>
+    Public Sub TheGridFilterCountsTheLitesOfTheBarsThePatternLaysOut()
+        Dim pattern = LoadPattern("1325", 20, 30)
+        pattern.ApplyLayout()
+        Dim filter = DirectCast(NewFactory().GetObject("pklibrary", "1008", "GrilleAppQuestionFiltering_Grids", 0), WeltaRia.PKLibrary.GrilleAppQuestionFiltering_Grids)
+        Dim total, rectangles, shapes As Integer
+
+        ' As PK 235's pricing asks it: the unit's total, rectangle (A) and shaped (B) lites.
+        filter.GetABLiteCountInformation(DirectCast(pattern.window, Window), total, rectangles, shapes)
+
+        ' One bar each way through the middle: four rectangle lites.
+        Assert.Equal({4, 4, 0}, {total, rectangles, shapes})
+    End Sub
+
+    <Fact>
     Public Sub OffsetsALightSpeedGrilleByItsBarSize()
         Dim pattern As Object = LoadPattern("1325", 20, 30)
         Dim window As AWindow = pattern.window
