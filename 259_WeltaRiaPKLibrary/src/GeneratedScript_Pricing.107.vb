@@ -113,9 +113,9 @@ Public Partial Class GeneratedScript_Pricing
         ' single instance of this list is created here and passed to every unit's
         ' SetupSubunitHierarchy call in the loop below.
         Dim PMULIST As New List(Of SubUnitTypes)(8)
-        ' The order of the three types here is panel, fixed panel, rivet, the same order in which
+        ' The order of the three types here is glass, fixed panel, rivet, the same order in which
         ' the nested loops below fill their lists.
-        PMULIST.Add(SubUnitTypes.panel)
+        PMULIST.Add(SubUnitTypes.Glass)
         PMULIST.Add(SubUnitTypes.fixedpanel)
         PMULIST.Add(SubUnitTypes.rivet)
         ' Runs once for each container in m_lUnitPriceMods. If that collection is empty, no
@@ -460,9 +460,9 @@ Public Partial Class GeneratedScript_Pricing
             ' below. Those loops index lSubUnits with exactly the three types placed in PMULIST,
             ' so each type looped over must be in that list.
             prmcUnit.SetupSubunitHierarchy(PMULIST)
-            ' Runs once for each panel sub-unit of the current unit. If the unit has none, no
-            ' panel entries are built. Each panel gets its own 51 newly constructed entries.
-            For Each prmcPanel As PriceModContainer In prmcUnit.lSubUnits(SubUnitTypes.panel)
+            ' Runs once for each glass sub-unit of the current unit. If the unit has none, no
+            ' glass entries are built. Each glass gets its own 51 newly constructed entries.
+            For Each prmcPanel As PriceModContainer In prmcUnit.lSubUnits(SubUnitTypes.Glass)
                 ' The capacity of 51 equals the number of Add calls in this loop body.
                 prmcPanel.lPriceMods = New ScriptPriceModList(51)
                 prmcPanel.lPriceMods.Add(New ScriptPriceMod("PDL", False, 2492, Single.MinValue, Single.MaxValue, -1, "", ScriptPriceModCategory.Standard, ""))

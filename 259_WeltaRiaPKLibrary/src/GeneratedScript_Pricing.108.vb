@@ -59,12 +59,12 @@ Partial Public Class GeneratedScript_Pricing
             WUPM = m_lUnitPriceMods(iWin)
 
             ' Cache pricemods for all glass on window (if any)
-            iNumSubUnitsOfType = WUPM.lSubUnits(SubUnitTypes.eGlass).Count
+            iNumSubUnitsOfType = WUPM.lSubUnits(SubUnitTypes.Glass).Count
             ' With zero sub-units the bound is -1, which gives an empty inner array rather than
             ' Nothing, so stages can loop without a null check.
             ReDim glassPriceMods(iWin)(iNumSubUnitsOfType - 1)
             For iSU = 0 To iNumSubUnitsOfType - 1
-                pm = WUPM.lSubUnits(SubUnitTypes.eGlass)(iSU)
+                pm = WUPM.lSubUnits(SubUnitTypes.Glass)(iSU)
                 ' The inner index matches the position in WUPM.lSubUnits, so the caches line up
                 ' with their price mod containers.
                 glassPriceMods(iWin)(iSU) = New GlassInfo_PB8(pm.ContainingUnit)

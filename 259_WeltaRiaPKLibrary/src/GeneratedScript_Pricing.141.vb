@@ -224,10 +224,10 @@ Partial Public Class GeneratedScript_Pricing
             End If
 
             ' Begin PDL kits
-            For iSubUnitIndex = 0 To priceModObj.lSubUnits(SubUnitTypes.ST_GLASS).Count - 1
+            For iSubUnitIndex = 0 To priceModObj.lSubUnits(SubUnitTypes.Glass).Count - 1
                 ' lGlassInfos(unit) must line up index-for-index with the unit's ST_GLASS
                 ' sub-units. With no glass sub-units this loop does nothing.
-                subUnitPriceMod = priceModObj.lSubUnits(SubUnitTypes.ST_GLASS)(iSubUnitIndex)
+                subUnitPriceMod = priceModObj.lSubUnits(SubUnitTypes.Glass)(iSubUnitIndex)
                 glassInfo = lGlassInfos(iUnitTypeIndex)(iSubUnitIndex)
 
                 ' Glass conditions are cached per sub-unit and evaluated against subUnitPriceMod,
@@ -252,7 +252,7 @@ Partial Public Class GeneratedScript_Pricing
                     dNewPriceModValue = CustomValue("ReturnPDLPrice", New CustomPricingValueParam(subUnitPriceMod, m_iPriceBookID))
                     dTempPrice = dNewPriceModValue
                     subUnitPriceMod.SetPriceModValue("PDL Kit", dNewPriceModValue)
-                    AddPricingHistory("PDL Kit", dNewPriceModValue, iUnitTypeIndex, iSubUnitIndex, SubUnitTypes.ST_GLASS, -1, "=", 86768, dTempPrice, False)
+                    AddPricingHistory("PDL Kit", dNewPriceModValue, iUnitTypeIndex, iSubUnitIndex, SubUnitTypes.Glass, -1, "=", 86768, dTempPrice, False)
                 End If
 
                 ' Regular multiplier: PDL kit, not field service, and either included component
@@ -321,7 +321,7 @@ Partial Public Class GeneratedScript_Pricing
                     dNewPriceModValue = Round(dNewPriceModValue, 0.05, RoundingDirections.Down)
                     subUnitPriceMod.SetPriceModValue("PDL Kit", dNewPriceModValue)
                     ' For "x" entries dTempPrice carries the factor, not the result.
-                    AddPricingHistory("PDL Kit", dNewPriceModValue, iUnitTypeIndex, iSubUnitIndex, SubUnitTypes.ST_GLASS, -1, "x", 86769, dTempPrice, False)
+                    AddPricingHistory("PDL Kit", dNewPriceModValue, iUnitTypeIndex, iSubUnitIndex, SubUnitTypes.Glass, -1, "x", 86769, dTempPrice, False)
                 End If
 
                 ' Service-request multiplier: chargeable answered Yes and visible, PDL kit, field
@@ -391,7 +391,7 @@ Partial Public Class GeneratedScript_Pricing
                     dNewPriceModValue *= subUnitPriceMod.GetPriceModValue("PDL Kit")
                     dNewPriceModValue = Round(dNewPriceModValue, 0.05, RoundingDirections.Down)
                     subUnitPriceMod.SetPriceModValue("PDL Kit", dNewPriceModValue)
-                    AddPricingHistory("PDL Kit", dNewPriceModValue, iUnitTypeIndex, iSubUnitIndex, SubUnitTypes.ST_GLASS, -1, "x", 86770, dTempPrice, False)
+                    AddPricingHistory("PDL Kit", dNewPriceModValue, iUnitTypeIndex, iSubUnitIndex, SubUnitTypes.Glass, -1, "x", 86770, dTempPrice, False)
                 End If
 
             Next iSubUnitIndex

@@ -81,4 +81,35 @@ Public Class GrillePricingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub BookEightsPDLKitRulePricesAPDLKitsGlassThroughTheBrandsLibrary()
+        Using database As New LocalDatabase(
+                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+                "INSERT INTO AttrPricing VALUES (417, 'Yes', '-', '-', 6.5, NULL)")
+            Dim data = database.Open()
+            ' A PDL kit of a vinyl unit (whose glass no book 8 glass price rule prices) of pattern 25 (Diamond) of 7 lites.
+            Dim glass = GlassOf(data, 25, "Number of Lites=7", "Number of Rectangle Lites=0")
+            Dim unit = DirectCast(glass.ParentWindow, Window)
+            ' The model's glass sub-unit, of its unit's library.
+            glass.SubUnitType = SubUnitTypes.Glass
+            glass.LibraryObject = unit.LibraryObject
+            unit.SeriesName = "Latitude Series"
+            unit.QuestionGroups("Unit").Questions.Add(NewQuestion("Component Part Type", "PDL Kit"))
+            Dim bookPricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "235", "Pricing", 0), NonCS_Pricing)
+            DirectCast(bookPricing, AVSAObject).DataAccess = data
+            DirectCast(bookPricing, AVSAObject).LibraryObject = unit.LibraryObject
+            Dim common As New VSACommon With {.LibraryObject = unit.LibraryObject, .DataAccess = data}
+            common.Windows.Add(unit)
+            common.WindowSets.Add(unit.ParentWindowset)
+
+            bookPricing.Pricing(common)
+
+            ' Book 8's PDL kit rule prices the glass's diamond lites, as the pricing counted them, through the
+            ' shared functions (PK 200), which ask PK 1016 (251).
+            Dim entry = Assert.Single(bookPricing.PricingHistory, Function(h) h.RuleID = 86768)
+            Assert.Equal(45.5F, entry.Value)
+        End Using
+    End Sub
+
 End Class
