@@ -69,6 +69,11 @@ namespace BaseCampWebServices
                     // No configurator nor product knowledge is served here.
                     Add(oReply, Call.Method + "Result", "Failed");
                     return true;
+                case "GetServerConfigurators":
+                    // No configurator is served here: the server's list is empty.
+                    Add(oReply, Call.Method + "Result", "Success");
+                    AddList(oReply, "data", new string[0]);
+                    return true;
                 case "CheckDatabaseUpdate":
                 case "CheckBrandedDatabaseUpdate":
                 case "CheckSqlToAccessUpdate":

@@ -58,8 +58,11 @@ namespace ZALDETIA.Autoloader.Tests
             return new BaseCampWebServices.Program(m_sData).Start("http://127.0.0.1:" + port + "/");
         }
 
-        /// <summary>Runs the Autoloader of the folder as BaseCamp's service starts it, with the web services up.</summary>
-        private int[] Run(string password, string serverContent, bool zipped, int runs)
+        /// <summary>
+        /// Runs the Autoloader of the folder as BaseCamp's service starts it, or with the user and
+        /// password alone as the Scheduler starts it, with the web services up.
+        /// </summary>
+        private int[] Run(string password, string serverContent, bool zipped, int runs, bool userAndPasswordOnly = false)
         {
             int port = SoapService.FreePort();
             Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
@@ -70,7 +73,7 @@ namespace ZALDETIA.Autoloader.Tests
             {
                 int[] results = new int[runs];
                 for (int i = 0; i < runs; i++)
-                    results[i] = new Autoloader(m_sRoot, new[] { "demo", password, "BC", "1", "skipuserinteractionui" }).Run();
+                    results[i] = new Autoloader(m_sRoot, userAndPasswordOnly ? new[] { "demo", password } : new[] { "demo", password, "BC", "1", "skipuserinteractionui" }).Run();
                 return results;
             }
         }
@@ -106,6 +109,15 @@ namespace ZALDETIA.Autoloader.Tests
             Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1));
             Assert.Equal("new content", File.ReadAllText(Path.Combine(m_sRoot, "Temp", "a.txt")));
             Assert.Contains("<File name=\"\\a.txt\" basepath=\"\\Braberen\" status=\"closed\"", File.ReadAllText(Path.Combine(m_sRoot, "AutoloaderManifest.xml")));
+        }
+    
+        [Fact]
+        public void Run_WithUserAndPasswordOnly_AsTheSchedulerStartsIt_ComparesTheServersConfigurators_AndDownloads()
+        {
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            // Not run from a service, it reads the server's configurators too (none here) before the download.
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1, true));
+            Assert.Equal("new content", File.ReadAllText(Path.Combine(m_sRoot, "Temp", "a.txt")));
         }
     }
 }
