@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Threading;
 using System.Windows.Forms;
 using System.Xml;
 using Ionic.Zlib;
@@ -130,10 +131,25 @@ namespace ZALDETIA.Autoloader
 
                 AutoloaderStatus status = new AutoloaderStatus(oAutoloaderLib.BrandingConfiguration, RootDirectory + @"\Images");
                 m_oALThreadHelper = new AutoloaderStatusThreadHelper(status);
+                // The window runs modal on its own thread (its UICreated flag), so that it paints and
+                // answers Cancel while this one downloads; the download's result closes it.
+                Thread uiThread = null;
                 if (!IsSilentMode)
-                    status.Show();
+                {
+                    uiThread = new Thread(() => status.ShowDialog());
+                    uiThread.SetApartmentState(ApartmentState.STA);
+                    uiThread.Start();
+                    while (!status.UICreated && uiThread.IsAlive)
+                        Thread.Sleep(50);
+                }
                 bool updated = GetApplicationFiles(m_oALThreadHelper, true);
-                status.Close();
+                if (uiThread != null && uiThread.IsAlive)
+                {
+                    status.Invoke(new Action<bool>(status.CloseFormByDelegateOnly), updated);
+                    uiThread.Join();
+                }
+                else
+                    status.Close();
                 return (int)(updated ? AutoLoaderCheckExistingRegistryReturnCode.Success : AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred);
             }
             catch (Exception ex)

@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using Xunit;
@@ -58,11 +59,13 @@ namespace ZALDETIA.Autoloader.Tests
             return new BaseCampWebServices.Program(m_sData).Start("http://127.0.0.1:" + port + "/");
         }
 
+        private Autoloader m_oAutoloader;
+
         /// <summary>
-        /// Runs the Autoloader of the folder as BaseCamp's service starts it, or with the user and
-        /// password alone as the Scheduler starts it, with the web services up.
+        /// Runs the Autoloader of the folder with the web services up: as BaseCamp's service starts
+        /// it, else with the options given after the user and password (none as the Scheduler starts it).
         /// </summary>
-        private int[] Run(string password, string serverContent, bool zipped, int runs, bool userAndPasswordOnly = false)
+        private int[] Run(string password, string serverContent, bool zipped, int runs, string[] options = null)
         {
             int port = SoapService.FreePort();
             Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
@@ -73,7 +76,7 @@ namespace ZALDETIA.Autoloader.Tests
             {
                 int[] results = new int[runs];
                 for (int i = 0; i < runs; i++)
-                    results[i] = new Autoloader(m_sRoot, userAndPasswordOnly ? new[] { "demo", password } : new[] { "demo", password, "BC", "1", "skipuserinteractionui" }).Run();
+                    results[i] = (m_oAutoloader = new Autoloader(m_sRoot, new[] { "demo", password }.Concat(options ?? new[] { "BC", "1", "skipuserinteractionui" }).ToArray())).Run();
                 return results;
             }
         }
@@ -116,8 +119,18 @@ namespace ZALDETIA.Autoloader.Tests
         {
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
             // Not run from a service, it reads the server's configurators too (none here) before the download.
-            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1, true));
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1, new string[0]));
             Assert.Equal("new content", File.ReadAllText(Path.Combine(m_sRoot, "Temp", "a.txt")));
+        }
+    
+        [Fact]
+        public void Run_WithItsStatusWindow_ShowsItWhileDownloading_AndClosesItWithTheResult()
+        {
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1, new[] { "BC", "1" }));
+            AutoloaderStatus status = ((AutoloaderStatusThreadHelper)typeof(Autoloader).GetField("m_oALThreadHelper", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(m_oAutoloader)).oTStatus;
+            Assert.True(status.UICreated);
+            Assert.Equal(System.Windows.Forms.DialogResult.OK, status.StatusResult);
         }
     }
 }
