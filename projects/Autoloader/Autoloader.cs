@@ -143,13 +143,14 @@ namespace ZALDETIA.Autoloader
                         Thread.Sleep(50);
                 }
                 bool updated = GetApplicationFiles(m_oALThreadHelper, true);
-                if (uiThread != null && uiThread.IsAlive)
+                if (uiThread == null)
+                    status.Close();
+                else
                 {
-                    status.Invoke(new Action<bool>(status.CloseFormByDelegateOnly), updated);
+                    if (uiThread.IsAlive)
+                        status.BeginInvoke(new Action<bool>(status.CloseFormByDelegateOnly), updated);
                     uiThread.Join();
                 }
-                else
-                    status.Close();
                 return (int)(updated ? AutoLoaderCheckExistingRegistryReturnCode.Success : AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred);
             }
             catch (Exception ex)
@@ -159,10 +160,10 @@ namespace ZALDETIA.Autoloader
             }
         }
 
-        /// <summary>Runs a delegate of the status window on its thread; its result, or null without a window.</summary>
+        /// <summary>Runs a delegate of the status window on its thread; its result, or null without a window (or once it is canceled and closed).</summary>
         private object RunDelegateOnThreadedUI(AutoloaderStatus threadedUI, Delegate method, params object[] args)
         {
-            if (threadedUI == null || method == null)
+            if (threadedUI == null || method == null || threadedUI.Canceled)
                 return null;
             return threadedUI.InvokeRequired ? threadedUI.Invoke(method, args) : method.DynamicInvoke(args);
         }
@@ -220,6 +221,8 @@ namespace ZALDETIA.Autoloader
             {
                 for (int chunk = 1; chunk <= file.FileChunk; chunk++)
                 {
+                    if (threadHelper.oThreadedUI.Canceled)
+                        return false;
                     byte[] data = null;
                     int fileZipType = (int)zipType;
                     bool fileInCache = false;

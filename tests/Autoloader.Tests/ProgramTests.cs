@@ -123,14 +123,40 @@ namespace ZALDETIA.Autoloader.Tests
             Assert.Equal("new content", File.ReadAllText(Path.Combine(m_sRoot, "Temp", "a.txt")));
         }
     
+        private AutoloaderStatus Status()
+        {
+            Autoloader autoloader = m_oAutoloader;
+            object helper = autoloader == null ? null : typeof(Autoloader).GetField("m_oALThreadHelper", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(autoloader);
+            return helper == null ? null : ((AutoloaderStatusThreadHelper)helper).oTStatus;
+        }
+
         [Fact]
         public void Run_WithItsStatusWindow_ShowsItWhileDownloading_AndClosesItWithTheResult()
         {
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
             Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1, new[] { "BC", "1" }));
-            AutoloaderStatus status = ((AutoloaderStatusThreadHelper)typeof(Autoloader).GetField("m_oALThreadHelper", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(m_oAutoloader)).oTStatus;
-            Assert.True(status.UICreated);
-            Assert.Equal(System.Windows.Forms.DialogResult.OK, status.StatusResult);
+            Assert.True(Status().UICreated);
+            Assert.Equal(System.Windows.Forms.DialogResult.OK, Status().StatusResult);
+        }
+
+        [Fact]
+        public void Run_CanceledFromItsStatusWindow_StopsTheDownload()
+        {
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            byte[] content = new byte[3000000];
+            new Random(1).NextBytes(content);
+            // Cancel is pressed as soon as the window is up, while the 33 chunks download.
+            System.Threading.Thread canceler = new System.Threading.Thread(() =>
+            {
+                for (int i = 0; i < 600 && (Status() == null || !Status().UICreated); i++)
+                    System.Threading.Thread.Sleep(50);
+                Status().Invoke(new Action(Status().CancelAutoloader));
+            });
+            canceler.Start();
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred }, Run("secret", Convert.ToBase64String(content), true, 1, new[] { "BC", "1" }));
+            canceler.Join();
+            Assert.Contains("Failed to update file \\a.txt", Log());
+            Assert.True(new FileInfo(Path.Combine(m_sRoot, "Temp", "a.txt")).Length < 4000000);
         }
     }
 }
