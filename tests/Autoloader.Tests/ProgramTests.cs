@@ -145,10 +145,10 @@ namespace ZALDETIA.Autoloader.Tests
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
             byte[] content = new byte[3000000];
             new Random(1).NextBytes(content);
-            // Cancel is pressed as soon as the window is up, while the 33 chunks download.
+            // Cancel is pressed once the window is up and the first of the 33 chunks is on its way.
             System.Threading.Thread canceler = new System.Threading.Thread(() =>
             {
-                for (int i = 0; i < 600 && (Status() == null || !Status().UICreated); i++)
+                for (int i = 0; i < 600 && (Status() == null || !Status().UICreated || !File.Exists(Path.Combine(m_sRoot, "Temp", "a.txt"))); i++)
                     System.Threading.Thread.Sleep(50);
                 Status().Invoke(new Action(Status().CancelAutoloader));
             });
