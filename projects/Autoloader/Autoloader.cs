@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Threading;
 using System.Windows.Forms;
 using System.Xml;
 using Ionic.Zlib;
@@ -130,10 +131,26 @@ namespace ZALDETIA.Autoloader
 
                 AutoloaderStatus status = new AutoloaderStatus(oAutoloaderLib.BrandingConfiguration, RootDirectory + @"\Images");
                 m_oALThreadHelper = new AutoloaderStatusThreadHelper(status);
+                // The window runs modal on its own thread (its UICreated flag), so that it paints and
+                // answers Cancel while this one downloads; the download's result closes it.
+                Thread uiThread = null;
                 if (!IsSilentMode)
-                    status.Show();
+                {
+                    uiThread = new Thread(() => status.ShowDialog());
+                    uiThread.SetApartmentState(ApartmentState.STA);
+                    uiThread.Start();
+                    while (!status.UICreated && uiThread.IsAlive)
+                        Thread.Sleep(50);
+                }
                 bool updated = GetApplicationFiles(m_oALThreadHelper, true);
-                status.Close();
+                if (uiThread == null)
+                    status.Close();
+                else
+                {
+                    if (uiThread.IsAlive)
+                        status.BeginInvoke(new Action<bool>(status.CloseFormByDelegateOnly), updated);
+                    uiThread.Join();
+                }
                 return (int)(updated ? AutoLoaderCheckExistingRegistryReturnCode.Success : AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred);
             }
             catch (Exception ex)
@@ -143,10 +160,10 @@ namespace ZALDETIA.Autoloader
             }
         }
 
-        /// <summary>Runs a delegate of the status window on its thread; its result, or null without a window.</summary>
+        /// <summary>Runs a delegate of the status window on its thread; its result, or null without a window (or once it is canceled and closed).</summary>
         private object RunDelegateOnThreadedUI(AutoloaderStatus threadedUI, Delegate method, params object[] args)
         {
-            if (threadedUI == null || method == null)
+            if (threadedUI == null || method == null || threadedUI.Canceled)
                 return null;
             return threadedUI.InvokeRequired ? threadedUI.Invoke(method, args) : method.DynamicInvoke(args);
         }
@@ -204,6 +221,8 @@ namespace ZALDETIA.Autoloader
             {
                 for (int chunk = 1; chunk <= file.FileChunk; chunk++)
                 {
+                    if (threadHelper.oThreadedUI.Canceled)
+                        return false;
                     byte[] data = null;
                     int fileZipType = (int)zipType;
                     bool fileInCache = false;

@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using Xunit;
@@ -58,8 +59,13 @@ namespace ZALDETIA.Autoloader.Tests
             return new BaseCampWebServices.Program(m_sData).Start("http://127.0.0.1:" + port + "/");
         }
 
-        /// <summary>Runs the Autoloader of the folder as BaseCamp's service starts it, with the web services up.</summary>
-        private int[] Run(string password, string serverContent, bool zipped, int runs)
+        private Autoloader m_oAutoloader;
+
+        /// <summary>
+        /// Runs the Autoloader of the folder with the web services up: as BaseCamp's service starts
+        /// it, else with the options given after the user and password (none as the Scheduler starts it).
+        /// </summary>
+        private int[] Run(string password, string serverContent, bool zipped, int runs, string[] options = null)
         {
             int port = SoapService.FreePort();
             Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
@@ -70,7 +76,7 @@ namespace ZALDETIA.Autoloader.Tests
             {
                 int[] results = new int[runs];
                 for (int i = 0; i < runs; i++)
-                    results[i] = new Autoloader(m_sRoot, new[] { "demo", password, "BC", "1", "skipuserinteractionui" }).Run();
+                    results[i] = (m_oAutoloader = new Autoloader(m_sRoot, new[] { "demo", password }.Concat(options ?? new[] { "BC", "1", "skipuserinteractionui" }).ToArray())).Run();
                 return results;
             }
         }
@@ -106,6 +112,51 @@ namespace ZALDETIA.Autoloader.Tests
             Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1));
             Assert.Equal("new content", File.ReadAllText(Path.Combine(m_sRoot, "Temp", "a.txt")));
             Assert.Contains("<File name=\"\\a.txt\" basepath=\"\\Braberen\" status=\"closed\"", File.ReadAllText(Path.Combine(m_sRoot, "AutoloaderManifest.xml")));
+        }
+    
+        [Fact]
+        public void Run_WithUserAndPasswordOnly_AsTheSchedulerStartsIt_ComparesTheServersConfigurators_AndDownloads()
+        {
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            // Not run from a service, it reads the server's configurators too (none here) before the download.
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1, new string[0]));
+            Assert.Equal("new content", File.ReadAllText(Path.Combine(m_sRoot, "Temp", "a.txt")));
+        }
+    
+        private AutoloaderStatus Status()
+        {
+            Autoloader autoloader = m_oAutoloader;
+            object helper = autoloader == null ? null : typeof(Autoloader).GetField("m_oALThreadHelper", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(autoloader);
+            return helper == null ? null : ((AutoloaderStatusThreadHelper)helper).oTStatus;
+        }
+
+        [Fact]
+        public void Run_WithItsStatusWindow_ShowsItWhileDownloading_AndClosesItWithTheResult()
+        {
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1, new[] { "BC", "1" }));
+            Assert.True(Status().UICreated);
+            Assert.Equal(System.Windows.Forms.DialogResult.OK, Status().StatusResult);
+        }
+
+        [Fact]
+        public void Run_CanceledFromItsStatusWindow_StopsTheDownload()
+        {
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            byte[] content = new byte[3000000];
+            new Random(1).NextBytes(content);
+            // Cancel is pressed once the window is up and the first of the 33 chunks is on its way.
+            System.Threading.Thread canceler = new System.Threading.Thread(() =>
+            {
+                for (int i = 0; i < 600 && (Status() == null || !Status().UICreated || !File.Exists(Path.Combine(m_sRoot, "Temp", "a.txt"))); i++)
+                    System.Threading.Thread.Sleep(50);
+                Status().Invoke(new Action(Status().CancelAutoloader));
+            });
+            canceler.Start();
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred }, Run("secret", Convert.ToBase64String(content), true, 1, new[] { "BC", "1" }));
+            canceler.Join();
+            Assert.Contains("Failed to update file \\a.txt", Log());
+            Assert.True(new FileInfo(Path.Combine(m_sRoot, "Temp", "a.txt")).Length < 4000000);
         }
     }
 }
