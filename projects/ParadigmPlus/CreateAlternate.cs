@@ -8,6 +8,7 @@ using TormeVex.Quotation;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.GlobalChanges;
+using ZALDETIA.HelperClasses;
 using ZALDETIA.QuoteManagement;
 using ZALDETIA.QuoteManagement.CopyQuote;
 using ZALDETIA.UpdatePK;
@@ -84,6 +85,8 @@ namespace WeltaRia.ClientApplication.GlobalChanges
                     quote.ConfiguratorPreferences.RemoveAll(old => old.BrandID == brandChanges.Key && old.Name == change.Name);
                     quote.ConfiguratorPreferences.Add(new clsPreferences { BrandID = brandChanges.Key, Name = change.Name, AnswerName = change.ReplacementValue });
                 }
+                // The quote is saved with its preferences' XML (as 293's preference update keeps it).
+                QuotePreferencesHelper.RegenerateQuotePreferencesXml(quote);
                 changedLIMIDList.AddRange(quote.LineItemMasters.Where(line => line.BrandID == brandChanges.Key
                     && (options.LineItemMastersToChange == null || options.LineItemMastersToChange.Contains(line.LineItemMasterID))).Select(line => line.LineItemMasterID));
             }

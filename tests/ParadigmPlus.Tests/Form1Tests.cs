@@ -18,7 +18,7 @@ using ZALDETIA.IDataAccess;
 namespace ParadigmPlus.Tests
 {
     /// <summary>Form1's quote callbacks, as the project tree calls them, on quotes in the signed-in user's local database.</summary>
-    public class Form1Tests : IDisposable
+    public partial class Form1Tests : IDisposable
     {
         readonly ProgramTests m_oClientFolder = new ProgramTests();
         readonly clsApplicationObject m_oAppObject;
