@@ -72,6 +72,13 @@ namespace ParadigmPlus.Tests
                 Assert.Equal(ChildQuoteTypes.Template, oCopiedTemplate.ChildType);
                 Assert.Equal("Contract copy", LoadLocal(oCopiedTemplate.ChildID).QuotationName);
                 Assert.Equal(oTemplate.QuotationID, LoadLocal(oQuote.QuotationID).ChildQuotes.Single().ChildID);
+
+                // No: the copy is made without its template.
+                seen = MessageBoxCloser.Answer(() => gCopy = oForm.OnCopyQuote(oQuote.QuotationID), oDialog => oDialog is FormNewQuote ? DialogResult.OK
+                    : oDialog.GetType().Name == "MessageBoxForm" ? DialogResult.No : DialogResult.None);
+                Assert.Contains(seen, text => text.StartsWith("Would you like to copy all contract options"));
+                Assert.NotEqual(Guid.Empty, gCopy);
+                Assert.Empty(LoadLocal(gCopy).ChildQuotes);
             }
         }
 
