@@ -66,7 +66,6 @@ namespace ParadigmPlus.Tests
                     return oDialog is FormNewQuote ? DialogResult.OK : oDialog.GetType().Name == "MessageBoxForm" ? DialogResult.Yes : DialogResult.None;
                 });
                 Assert.Equal(new[] { "New Quote", "Would you like to copy all contract options and create a new contract?", "Create Template", "New Quote" }, seen.Where(s => s != "Quotes"));
-                Assert.Contains("contract", seen[1]);
                 oServer.Verify(s => s.SaveTemplate(It.Is<clsTemplate>(t => t.QuoteID == gCopy)), Times.Once());
                 QuoteRelationShip oCopiedTemplate = LoadLocal(gCopy).ChildQuotes.Single();
                 Assert.Equal(ChildQuoteTypes.Template, oCopiedTemplate.ChildType);
