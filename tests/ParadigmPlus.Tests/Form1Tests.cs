@@ -208,7 +208,8 @@ namespace ParadigmPlus.Tests
         public void AQuoteOpensFromTheProjectTreeWithItsLines()
         {
             clsQuotation oQuote = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuotationName = "Windows", Status = QuoteStatus.Open };
-            oQuote.AddLineItemMaster(new clsLineItemMaster(1) { Description = "Picture window", Quantity = 2 });
+            // The line's drawing, as the configurator saves it, kept by the local store.
+            oQuote.AddLineItemMaster(new clsLineItemMaster(1) { Description = "Picture window", Quantity = 2, SerializedDrawingPrimes = new ZALDETIA.Controls.RenderControl.PrimeConverter().ConvertPrimeToStream(new ZALDETIA.Controls.RenderControl.Primes.PrimeContainerList { new ZALDETIA.Controls.RenderControl.Primes.PrimeContainer() }) });
             Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oQuote, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
             ProjectControl oTree = (ProjectControl)m_oForm.Controls["projectControl1"];
             oTree.AddRecentQuotes(new System.Collections.ArrayList { oQuote.QuotationID });

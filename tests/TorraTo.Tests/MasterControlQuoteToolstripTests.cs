@@ -32,7 +32,7 @@ namespace TorraTo.Tests
             var oUpdate = new UpdateCustomToolstripButtonsEventParameters { Quote = new clsQuotation(), SelectedLIMs = new List<clsLineItemMaster>(), AppObject = oParameters.AppObject };
             oRegion.RegionEventAggregator.GetEvent<UpdateCustomToolstripButtonsEvent>().Publish(oUpdate);
             Assert.False(oCAD.Enabled);
-            oUpdate.SelectedLIMs.Add(new clsLineItemMaster(1));
+            oUpdate.SelectedLIMs.Add(new clsLineItemMaster(1) { SerializedDrawingPrimes = new ZALDETIA.Controls.RenderControl.PrimeConverter().ConvertPrimeToStream(new ZALDETIA.Controls.RenderControl.Primes.PrimeContainerList { new ZALDETIA.Controls.RenderControl.Primes.PrimeContainer() }) });
             oRegion.RegionEventAggregator.GetEvent<UpdateCustomToolstripButtonsEvent>().Publish(oUpdate);
             Assert.True(oCAD.Enabled);
         }

@@ -39,6 +39,9 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
                 Assert.Contains("<wid Value=\"12\" />", parameters.LineItemMaster.UnitConfiguration);
                 Assert.Equal("Double Hung, White", parameters.LineItemMaster.LineItems[0].Description);
+                // Its price and PK version come back across the domain with it.
+                Assert.Equal(100f, parameters.LineItemMaster.LineItems[0].DealerPrice);
+                Assert.Equal(101, parameters.LineItemMaster.PKVersionNumber);
             }
             finally
             {

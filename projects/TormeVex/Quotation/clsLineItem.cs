@@ -76,7 +76,12 @@ namespace TormeVex.Quotation
         public double Tax3 { get; set; }
         public double Tax4 { get; set; }
         public double ManufacturerFreight { get; set; }
-        public byte[] SerializedDrawingPrimesNative { get; set; }
+        /// <summary>SerializedDrawingPrimes zipped, as the server stores it; null when the line item has no drawing.</summary>
+        public byte[] SerializedDrawingPrimesNative
+        {
+            get { return SerializedDrawingPrimes == null ? null : Zip.ZipData(SerializedDrawingPrimes.ToArray()); }
+            set { SerializedDrawingPrimes = value == null ? null : new System.IO.MemoryStream(Zip.UnZipDataByte(value)); }
+        }
         /// <summary>The line's extra data XML, zipped.</summary>
         public byte[] ExtraDataNative { get; set; }
         public ChargeList InstallationCharges { get; set; } = new ChargeList();

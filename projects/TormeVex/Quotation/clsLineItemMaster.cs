@@ -1,5 +1,7 @@
 using System;
 using System.Collections.Generic;
+using System.IO;
+using System.Reflection;
 using System.Xml;
 
 namespace TormeVex.Quotation
@@ -103,8 +105,9 @@ namespace TormeVex.Quotation
         }
 
         /// <summary>
-        /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields as attributes, a &lt;Drawing Name=".."/&gt;
-        /// per drawing, a &lt;LineItem ID=".." ...&gt; per line item (its sub-lines nested) and nested sub-lines.
+        /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields as attributes (its drawing's primes in base64), a
+        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its prices and drawing
+        /// too, its sub-lines nested) and nested sub-lines.
         /// </summary>
         public string GetSerialization()
         {
@@ -131,6 +134,8 @@ namespace TormeVex.Quotation
             master.SetAttribute("HashCode", HashCode ?? string.Empty);
             master.SetAttribute("HashCodeNoLineNumbers", HashCodeNoLineNumbers ?? string.Empty);
             master.SetAttribute("HashCodeLineItemNumbers", HashCodeLineItemNumbers ?? string.Empty);
+            master.SetAttribute("PKVersionNumber", XmlConvert.ToString(PKVersionNumber));
+            WriteDrawing(master, SerializedDrawingPrimes);
             foreach (string drawing in DrawingFileNames)
             {
                 XmlElement element = doc.CreateElement("Drawing");
@@ -159,6 +164,12 @@ namespace TormeVex.Quotation
             element.SetAttribute("PurchasingLeadTime", XmlConvert.ToString(item.PurchasingLeadTime));
             element.SetAttribute("Field1", item.ExtraFields[0] ?? string.Empty);
             element.SetAttribute("Field2", item.ExtraFields[1] ?? string.Empty);
+            foreach (string name in LineItemPrices)
+            {
+                object value = typeof(clsLineItem).GetProperty(name).GetValue(item);
+                element.SetAttribute(name, value is bool ? XmlConvert.ToString((bool)value) : XmlConvert.ToString((double)value));
+            }
+            WriteDrawing(element, item.SerializedDrawingPrimes);
             if (item.POLineItem != null)
             {
                 element.SetAttribute("BookDate", XmlConvert.ToString(item.POLineItem.BookDate, XmlDateTimeSerializationMode.RoundtripKind));
@@ -168,6 +179,24 @@ namespace TormeVex.Quotation
                 element.AppendChild(WriteLineItem(doc, sub));
             }
             return element;
+        }
+
+        /// <summary>The line item's prices and price overrides that the serialization carries.</summary>
+        private static readonly string[] LineItemPrices = { "DealerPrice", "CustomerPrice", "ListPrice", "CustomerListPrice", "ManufacturerPrice",
+            "DealerExtendedPrice", "CustomerExtendedPrice", "OriginalDealerPrice", "OriginalCustomerPrice", "OriginalListPrice",
+            "OverrideDealerPrice", "OverrideCustomerPrice", "OverrideDealerDiscount" };
+
+        private static void WriteDrawing(XmlElement element, MemoryStream drawing)
+        {
+            if (drawing != null)
+            {
+                element.SetAttribute("UnitDrawing", Convert.ToBase64String(drawing.ToArray()));
+            }
+        }
+
+        private static MemoryStream ReadDrawing(XmlElement element)
+        {
+            return element.HasAttribute("UnitDrawing") ? new MemoryStream(Convert.FromBase64String(element.GetAttribute("UnitDrawing"))) : null;
         }
 
         public void LoadSerialization(string serialization)
@@ -194,6 +223,8 @@ namespace TormeVex.Quotation
             HashCode = master.GetAttribute("HashCode");
             HashCodeNoLineNumbers = master.GetAttribute("HashCodeNoLineNumbers");
             HashCodeLineItemNumbers = master.GetAttribute("HashCodeLineItemNumbers");
+            PKVersionNumber = XmlConvert.ToInt32(master.GetAttribute("PKVersionNumber"));
+            SerializedDrawingPrimes = ReadDrawing(master);
             LineItems.Clear();
             DrawingFileNames.Clear();
             LineItemMasters.Clear();
@@ -227,6 +258,13 @@ namespace TormeVex.Quotation
             item.PurchasingLeadTime = XmlConvert.ToInt32(element.GetAttribute("PurchasingLeadTime"));
             item.ExtraFields[0] = element.GetAttribute("Field1");
             item.ExtraFields[1] = element.GetAttribute("Field2");
+            foreach (string name in LineItemPrices)
+            {
+                PropertyInfo price = typeof(clsLineItem).GetProperty(name);
+                string value = element.GetAttribute(name);
+                price.SetValue(item, price.PropertyType == typeof(bool) ? (object)XmlConvert.ToBoolean(value) : XmlConvert.ToDouble(value));
+            }
+            item.SerializedDrawingPrimes = ReadDrawing(element);
             if (element.HasAttribute("BookDate"))
             {
                 item.POLineItem = new clsPOLineItem { BookDate = XmlConvert.ToDateTime(element.GetAttribute("BookDate"), XmlDateTimeSerializationMode.RoundtripKind) };
@@ -248,7 +286,13 @@ namespace TormeVex.Quotation
             set { UnitConfiguration = value == null ? null : Zip.UnZipData(value); }
         }
 
-        public byte[] SerializedDrawingPrimesNative { get; set; }
+        /// <summary>SerializedDrawingPrimes zipped, as the server stores it; null when the line has no drawing.</summary>
+        public byte[] SerializedDrawingPrimesNative
+        {
+            get { return SerializedDrawingPrimes == null ? null : Zip.ZipData(SerializedDrawingPrimes.ToArray()); }
+            set { SerializedDrawingPrimes = value == null ? null : new MemoryStream(Zip.UnZipDataByte(value)); }
+        }
+
         public int ItemID { get; set; }
         public int BrandID { get; set; }
         public int ProductKnowledgeVer { get; set; }

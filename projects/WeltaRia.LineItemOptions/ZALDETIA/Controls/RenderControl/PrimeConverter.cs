@@ -8,11 +8,11 @@ namespace ZALDETIA.Controls.RenderControl
 {
     public class PrimeConverter
     {
-        /// <summary>The prime containers the stream holds; none (an empty list) without a stream.</summary>
+        /// <summary>The prime containers the stream holds; null when it holds none (no stream, or an empty one), as its callers read "no drawing".</summary>
         public ArrayList ConvertStreamToPrimes(Stream primesStream)
         {
             if (primesStream == null || primesStream.Length == 0)
-                return new ArrayList();
+                return null;
             primesStream.Position = 0;
             return (ArrayList)new BinaryFormatter().Deserialize(primesStream);
         }
