@@ -196,7 +196,7 @@ namespace ZALDETIA.LocalDataAccess
             }
         }
 
-        /// <summary>Gives the quote the fields that SaveQuoteFields put on the quote file's root.</summary>
+        /// <summary>Gives the quote the fields that SaveQuoteFields put on the quote file's root, and its preferences from their text.</summary>
         private static void LoadQuoteFields(string serialization, clsQuotation quote)
         {
             XmlDocument doc = new XmlDocument();
@@ -224,6 +224,12 @@ namespace ZALDETIA.LocalDataAccess
             if (root.HasAttribute("QuoteHeader"))
             {
                 quote.QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = root.GetAttribute("QuoteHeader") };
+            }
+            // The preferences saved as text come back as the list the configurator reads, as the server loads a client's.
+            if (!string.IsNullOrEmpty(quote.ConfiguratorPreferencesXML))
+            {
+                quote.ConfiguratorPreferences = new TormeVex.Preferences.clsPreferencesList();
+                quote.ConfiguratorPreferences.LoadSerialization(quote.ConfiguratorPreferencesXML);
             }
         }
 

@@ -93,9 +93,8 @@ namespace ParadigmPlus.Tests
             };
             Assert.True(m_oForm.OnCreateAlternateWithOptions(oQuote.QuotationID, oOptions));
             clsQuotation oMade = LoadLocal(LoadLocal(oQuote.QuotationID).ChildQuotes.Single().ChildID);
-            var oPreferences = new TormeVex.Preferences.clsPreferencesList();
-            oPreferences.LoadSerialization(oMade.ConfiguratorPreferencesXML);
-            Assert.Equal("5000", oPreferences.Single(p => p.BrandID == 7 && p.Name == "Series").AnswerName);
+            // Reopened from the local store, the alternate holds the preference the configurator reads.
+            Assert.Equal("5000", oMade.ConfiguratorPreferences.Single(p => p.BrandID == 7 && p.Name == "Series").AnswerName);
         }
     }
 }
