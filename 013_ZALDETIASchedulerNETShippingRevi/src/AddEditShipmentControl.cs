@@ -1976,7 +1976,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                     // Internal shipments are checked against the receiving branch.
                                     // Other shipments compare the order's location with the
                                     // shipment's own branch.
-                                    if (m_oShipment.InternalShipmentStatus != InternalShipmentStatus.None)
+                                    if (m_oShipment.InternalShipmentStatus != InternalShipmentStatus.NotInternal)
                                     {
                                         if (WOLocation == m_oDataAccess.GetBranchName(m_oShipment.ReceivingBranchID))
                                         {
@@ -2000,7 +2000,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                             // Nothing is changed until the user answers Yes in this dialog. Any
                             // other answer only disposes it.
                             MoveWorkOrders oMoveWorkOrders = new MoveWorkOrders();
-                            oMoveWorkOrders.Initialize(tmpWOList, m_oShipment.ShipmentNumber, m_oShipment.Status, bInvalidShippingMethod, overLoadCapacity, overAreaCapacity, message, m_oShipment.InternalShipmentStatus != InternalShipmentStatus.None, m_oShipment.WorkOrderGroups, m_oDataAccess);
+                            oMoveWorkOrders.Initialize(tmpWOList, m_oShipment.ShipmentNumber, m_oShipment.Status, bInvalidShippingMethod, overLoadCapacity, overAreaCapacity, message, m_oShipment.InternalShipmentStatus != InternalShipmentStatus.NotInternal, m_oShipment.WorkOrderGroups, m_oDataAccess);
                             if (oMoveWorkOrders.ShowDialog(this) == DialogResult.Yes)
                             {
                                 foreach (WorkOrder wo in tmpWOList)
@@ -2052,10 +2052,10 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                     // shipments that have a ship date, and only with
                                     // SendShipDateCommunication on. Cancelling the note dialog
                                     // queues nothing.
-                                    if (m_oShipment.InternalShipmentStatus == InternalShipmentStatus.None
+                                    if (m_oShipment.InternalShipmentStatus == InternalShipmentStatus.NotInternal
                                         && m_oShipment.ShipDate != DateTime.MinValue && m_oConfig.SendShipDateCommunication) //add for internal and empty shipdate
                                     {
-                                        WorkOrderList workOrdersWithChangedShipDate = m_oDataAccess.GetWorkOrdersWithChangedShipDate(tmpWOList, m_oShipment.ShipDate, ShipDateCheckTypes.Shipment);
+                                        WorkOrderList workOrdersWithChangedShipDate = m_oDataAccess.GetWorkOrdersWithChangedShipDate(tmpWOList, m_oShipment.ShipDate, ShipDateCheckTypes.ShipmentShipDate);
                                         if (workOrdersWithChangedShipDate.Count > 0)
                                         {
                                             FormChangeShipDate dlg = new FormChangeShipDate(true);

@@ -669,7 +669,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             this.ShipMethod = new System.Windows.Forms.DataGridViewTextBoxColumn();
             this.DropNumber = new System.Windows.Forms.DataGridViewTextBoxColumn();
             this.gbBackOrder = new System.Windows.Forms.GroupBox();
-            this.backOrderReasonControl1 = new ZALDETIA.SchedulerNET.ShippingRevised.BackOrderReasonControl();
+            this.backOrderReasonControl1 = new ZALDETIA.SchedulerNET.BackOrderReasonControl();
             this.lblMainMessage = new System.Windows.Forms.Label();
             this.pictureBox1 = new System.Windows.Forms.PictureBox();
             this.chkCancelConfirmation = new System.Windows.Forms.CheckBox();

@@ -228,7 +228,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     {
                         // Only new internal shipments get this starting status. Edited ones keep
                         // the status they already have.
-                        m_oShipment.InternalShipmentStatus = InternalShipmentStatus.Not_Shipped;
+                        m_oShipment.InternalShipmentStatus = InternalShipmentStatus.Open;
                     }
                 }
 
@@ -285,7 +285,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 // captured in Initialize. The comparison includes the time of day. A new internal
                 // shipment is excluded because its status was set above in this same call.
                 if (m_oConfig.SendShipDateCommunication
-                    && m_oShipment.InternalShipmentStatus == InternalShipmentStatus.NotInternalShipment
+                    && m_oShipment.InternalShipmentStatus == InternalShipmentStatus.NotInternal
                     && m_oShipment.ShipDate != DateTime.MinValue
                     && m_dtOriginalShipDate != m_oShipment.ShipDate)
                 {
@@ -302,7 +302,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
                         // The data layer returns the subset of these orders whose ship date
                         // differs from the new one. If that subset is empty, nothing is queued.
-                        WorkOrderList woWithChangedShipDate = m_oDataAccess.GetWorkOrdersWithChangedShipDate(workOrders, m_oShipment.ShipDate, ShipDateCheckTypes.SHIPDATE_ArrayList_WOObject);
+                        WorkOrderList woWithChangedShipDate = m_oDataAccess.GetWorkOrdersWithChangedShipDate(workOrders, m_oShipment.ShipDate, ShipDateCheckTypes.ShipmentShipDate);
 
 
                         if (woWithChangedShipDate.Count > 0)
@@ -467,7 +467,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                             this.cbxReceivingLocation.SelectedItem = receiver;
                         }
                     }
-                    if (m_oShipment.InternalShipmentStatus != InternalShipmentStatus.NotInternalShipment)
+                    if (m_oShipment.InternalShipmentStatus != InternalShipmentStatus.NotInternal)
                     {
                         this.chkInternal.Checked = true;
                     }

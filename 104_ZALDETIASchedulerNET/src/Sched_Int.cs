@@ -236,10 +236,6 @@ namespace ZALDETIA.SchedulerNET
         // 013's weekly shipment editor names the two states a new shipment starts in.
         NotStaged = NotInternal,
         Incomplete = Open,
-        // 013's shipment editor names the state of a shipment that is not internal, and a new internal one's, so.
-        None = NotInternal,
-        NotInternalShipment = NotInternal,
-        Not_Shipped = Open,
     }
 
     /// <summary>
@@ -574,9 +570,6 @@ namespace ZALDETIA.SchedulerNET
         WorkOrderPlanShipDate = 0,
         ShipmentShipDate = 1,
         ShippedDate,
-        // 013's shipment editor checks the work orders against the shipment's ship date under these names.
-        Shipment = ShipmentShipDate,
-        SHIPDATE_ArrayList_WOObject = ShipmentShipDate,
     }
     #endregion
 }

@@ -11,8 +11,6 @@ namespace ZALDETIA.InventoryManager
         InventoryTransfer,
         Container,
         SearchItemRequireLocation,
-        FormInventoryCount,
-        // 229's container form opens the search so.
-        SelectFromInventory = Container
+        FormInventoryCount
 	}
 }

@@ -37,8 +37,15 @@ namespace RunUnitTestTemplate.Tests
                     Guid configuratorID = Guid.NewGuid();
                     command.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
                         "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
-                        "INSERT INTO Configurators VALUES ('" + configuratorID + "', " + (int)ConfiguratorTypes.PK + ", 'PK', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
-                        "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 100, 2, 'PK100');";
+                        "INSERT INTO Configurators VALUES (@ConfiguratorID, @ConfiguratorType, 'PK', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
+                        "INSERT INTO Versions VALUES (@VersionID, @ConfiguratorID, 100, 2, 'PK100');";
+                    foreach (var value in new Dictionary<string, object> { { "@ConfiguratorID", configuratorID.ToString() }, { "@ConfiguratorType", (int)ConfiguratorTypes.PK }, { "@VersionID", Guid.NewGuid().ToString() } })
+                    {
+                        DbParameter parameter = command.CreateParameter();
+                        parameter.ParameterName = value.Key;
+                        parameter.Value = value.Value;
+                        command.Parameters.Add(parameter);
+                    }
                     command.ExecuteNonQuery();
                 }
                 Console.SetIn(new StringReader(input));

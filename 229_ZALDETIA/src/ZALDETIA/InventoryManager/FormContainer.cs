@@ -1299,7 +1299,7 @@ namespace ZALDETIA.InventoryManager
         {
             this.Cursor = Cursors.WaitCursor;
 
-            using (FormSearch formSearch = new FormSearch(m_oDataAccess, CallMenuTypes.SelectFromInventory, string.Empty, string.Empty, m_oCurrentContainer.ContainerID))
+            using (FormSearch formSearch = new FormSearch(m_oDataAccess, CallMenuTypes.Container, string.Empty, string.Empty, m_oCurrentContainer.ContainerID))
             {
                 this.Cursor = Cursors.Default;
                 if (formSearch.ShowDialog(this) == DialogResult.OK)

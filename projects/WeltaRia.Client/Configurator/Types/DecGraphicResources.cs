@@ -1,12 +1,24 @@
-namespace WeltaRia.DECGraphic
+namespace WeltaRia.DECGraphic.DecGraphicResources
 {
-    /// <summary>The graphic DEC's texts the configurator reads.</summary>
-    public static class DecGraphicResources
+    /// <summary>The graphic DEC's texts: the configurator's and the DEC graphic steps' (023) display texts (DecGraphicResources.resx).</summary>
+    public class Strings
     {
-        public static class Strings
-        {
-            /// <summary>The description a special order line is given.</summary>
-            public const string SpecialDescription = "Special Order";
-        }
+        private static readonly System.Resources.ResourceManager ResourceManager =
+            new System.Resources.ResourceManager("WeltaRia.DECGraphic.DecGraphicResources.Strings", typeof(Strings).Assembly);
+
+        /// <summary>The description a special order line is given.</summary>
+        public const string SpecialDescription = "Special Order";
+
+        public static string CustomAlignmentQuestion { get { return ResourceManager.GetString("CustomAlignmentQuestion"); } }
+
+        public static string DisabledMullButtonMessage { get { return ResourceManager.GetString("DisabledMullButtonMessage"); } }
+
+        public static string NoAdditionalUnitsCanBeMulled { get { return ResourceManager.GetString("NoAdditionalUnitsCanBeMulled"); } }
+
+        public static string NoAdditionalUnitsCanBeMulledAtThisLocation { get { return ResourceManager.GetString("NoAdditionalUnitsCanBeMulledAtThisLocation"); } }
+
+        public static string ThreadedDialogCopyingUnitCaption { get { return ResourceManager.GetString("ThreadedDialogCopyingUnitCaption"); } }
+
+        public static string ThreadedDialogCopyingUnitText { get { return ResourceManager.GetString("ThreadedDialogCopyingUnitText"); } }
     }
 }
