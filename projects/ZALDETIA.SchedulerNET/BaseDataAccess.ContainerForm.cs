@@ -11,12 +11,10 @@ namespace ZALDETIA.SchedulerNET
     /// <summary>The scheduler data access's calls of the container form (229's FormContainer) and its dialogs.</summary>
     public partial class BaseDataAccess
     {
-        /// <summary>The locations (parent branches when ParentBranch).</summary>
+        /// <summary>The locations of both kinds (parent branches when ParentBranch).</summary>
         public virtual BranchList GetAllLocation(bool ParentBranch)
         {
-            BranchList locations = new BranchList();
-            locations.AddRange(FillList<ZALDETIA.InventoryManager.Branch>(Query("GetAllLocation", "@ParentBranch", ParentBranch)));
-            return locations;
+            return GetAllLocation(ParentBranch, 0);
         }
 
         /// <summary>The parent branch of the location (IsLocation), or the branch of the ID; null when there is none.</summary>
