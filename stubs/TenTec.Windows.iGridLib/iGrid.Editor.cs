@@ -140,11 +140,4 @@ namespace TenTec.Windows.iGridLib
     {
         None
     }
-
-    /// <summary>When a row shows the button that expands or collapses the rows below it.</summary>
-    public enum iGTreeButtonState
-    {
-        Hidden,
-        VisibleWhenAppropriate
-    }
 }

@@ -12,7 +12,8 @@ namespace TenTec.Windows.iGridLib
         Hidden,
         Visible,
         Expanded,
-        Collapsed
+        Collapsed,
+        VisibleWhenAppropriate
     }
 
     /// <summary>The lines the tree column draws between a parent row and its children (the stand-in draws none).</summary>

@@ -54,5 +54,38 @@ namespace ZALDETIA.BOMGenerator.GUI.Tests
                 Assert.Equal("B", rows[1].Cells[2].Value);
             }
         }
+
+        /// <summary>
+        /// A range table saved under each variable (a dimension, the mull length, the mull thickness) goes to the
+        /// data access under a type the range-table list asks BOM_LookupTables for (blt_Type IN (3,4,5)), so it is
+        /// listed; the rows' insert, over the catalog helper (none here), fails after the table's save.
+        /// </summary>
+        [Fact]
+        public void ARangeTableSavedUnderEachVariableIsStoredUnderATypeTheListReads()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetWindowDimensions"] = new List<Question> { new Question { DisplayName = "Width", BackendName = "Width" } };
+            var editor = EditorMemory.Editor(dataAccess);
+            typeof(EditorAppObject).GetProperty("ChangeControl").SetValue(editor, new WeltaRiaEditor.TemplatesLogicCore.PKChangeControl(0, System.Guid.Empty, "editor", editor.DataAccess));
+
+            using (var form = new FormEditRangeLookups())
+            {
+                form.Initialize(null, editor);
+                form.Show();
+                var variables = Field<ComboBox>(form, "cboRangeVariables");
+                for (int i = 0; i < variables.Items.Count; i++)
+                {
+                    form.GetType().GetMethod("btnRangeAdd_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { null, null });
+                    Field<TextBox>(form, "tbxRangeName").Text = "Range" + i;
+                    Field<DataGridView>(form, "dgvRangeRecords").Rows.Add(0.0, 10.0, "A");
+                    variables.SelectedIndex = i;
+                    Assert.ThrowsAny<TargetInvocationException>(() => form.GetType().GetMethod("Save", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, null));
+                }
+
+                var saved = dataAccess.Calls.Where(c => c.MethodName == "AddRuleLookupTable").Select(c => (RuleLookup)c.Args[0]).ToList();
+                Assert.Equal(new[] { 3, 4, 5 }, saved.Select(l => System.Convert.ToInt32(l.BOMLookupType)).OrderBy(t => t));
+                Assert.All(saved, l => Assert.Equal(RuleLookupTypes.Range, l.LookupType));
+            }
+        }
     }
 }
