@@ -11,6 +11,13 @@ namespace TormeVex
         TreeNode = 3,
         RetailProductCategory = 4,
         SeriesFamily = 5,
+        FIDIGIV = 6,
+        FIDIGROW = 7,
         WINDOWSET = WindowSet,
+        // 239's marketing text names: its rows are saved, and the configurator reads their texts, under the tree objects' types
+        WindowSetInTree = WindowSet,
+        ProductTreeNode = TreeNode,
+        RetailProductCategoryAnswer = RetailProductCategory,
+        SeriesFamilyAnswer = SeriesFamily,
     }
 }

@@ -1559,6 +1559,7 @@ namespace WeltaRiaEditor
         SubunitType = SubUnitType,
         NoTemplate = NotSpecified,
         WindowType = Shape,
+        SeriesFamilyAnswer = SeriesFamily,
     }
     
     /// <summary>

@@ -406,7 +406,7 @@ namespace WeltaRiaEditor
         private void compileAndTestToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void customCalculationsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void ManageExternalToolsMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void marketingTextToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void marketingTextToolStripMenuItem_Click(object sender, EventArgs e) { ShowScreen(() => new FormMarketingText(AppObject)); }
         private void menuItemClientToBrandMapping_Click(object sender, EventArgs e) { ShowScreen(() => new ClientToBrandMappingForm(m_oConfig.PartsConnectionString, m_oConfig.BraberenConnectionString, true)); }
         private void menuItemCompileAll_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemCreateFileCopyClipboardSetupCharges_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }

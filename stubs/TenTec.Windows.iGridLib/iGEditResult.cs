@@ -5,6 +5,7 @@ namespace TenTec.Windows.iGridLib
     {
         Proceed,
         Cancel,
-        Acceptable
+        Acceptable,
+        Reject
     }
 }

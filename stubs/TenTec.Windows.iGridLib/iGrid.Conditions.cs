@@ -82,6 +82,8 @@ namespace TenTec.Windows.iGridLib
                 e.Cancel = true;
                 m_oGrid.CancelEdit();
             }
+            else if (args.Result == iGEditResult.Reject)
+                e.Cancel = true;
         }
     }
 }

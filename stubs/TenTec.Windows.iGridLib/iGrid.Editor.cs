@@ -132,7 +132,8 @@ namespace TenTec.Windows.iGridLib
     {
         NotSet,
         Null,
-        DBNull
+        DBNull,
+        NullText
     }
 
     /// <summary>Which header parts light up under the mouse; the stand-in's headers never do.</summary>

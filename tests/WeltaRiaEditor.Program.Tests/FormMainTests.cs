@@ -150,13 +150,24 @@ namespace WeltaRiaEditor.Program.Tests
             instance.SetValue(null, editor);
             Guid sidelite = Guid.NewGuid();
             dataAccess.Answers["LoadAllQuestionGroups"] = new FullQuestionGroupList { new FullQuestionGroup { Questions = new FullQuestionList { new FullQuestion { QuestionID = sidelite, BackendName = "Sidelite", QuestionType = QuestionTypes.Binary } } } };
+            dataAccess.Answers["GetAllTreeNodes"] = new ProductTreeNodeList { new ProductTreeNode { ID = 5, Name = "Windows" } };
+            dataAccess.Answers["GetMarketingText"] = new List<ProductTreeMarketingText> { new ProductTreeMarketingText(5, TormeVex.InTreeTypes.ProductTreeNode, 0, "Best seller") };
             FormMain form = OpenInMemory(editor);
             ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
             var opened = new List<string>();
-            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "menuItemPricingAttributes", "mnuTemplatesEntryDoorSetupQuestions", "mnuChangeControlComments", "mnuViewChangesHistory", "mnuPricingProfilesManagement" })
+            string[] marketingRow = null;
+            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "menuItemPricingAttributes", "mnuTemplatesEntryDoorSetupQuestions", "mnuChangeControlComments", "mnuViewChangesHistory", "marketingTextToolStripMenuItem", "mnuPricingProfilesManagement" })
                 MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f =>
                 {
+                    // The marketing text screen's progress box closes once its load has read the tree and texts.
+                    if (f is TormeVex.ZALDETIAThreadBox4)
+                        return DialogResult.None;
                     opened.Add(f.GetType().Name);
+                    if (f is FormMarketingText)
+                    {
+                        var row = ((TenTec.Windows.iGridLib.iGrid)f.Controls.Find("igMarketingText", true)[0]).Rows[0];
+                        marketingRow = new[] { (string)row.Cells[0].Value, (string)row.Cells[2].Value };
+                    }
                     // Entry door questions: the tree's question assigned to the slab, first in order, and saved.
                     if (f is FormEntryDoorQuestionAssignment)
                     {
@@ -197,7 +208,8 @@ namespace WeltaRiaEditor.Program.Tests
                     ((Button)f.Controls.Find("btnSave", true)[0]).PerformClick();
                     return DialogResult.OK;
                 });
-            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "PricingByGroup", "PricingCodes", "FormEntryDoorQuestionAssignment", "MessageBoxForm", "FormChangeControlComments", "FormChangeControlViewHistory", "FormPricingProfileManagement" }, opened);
+            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "PricingByGroup", "PricingCodes", "FormEntryDoorQuestionAssignment", "MessageBoxForm", "FormChangeControlComments", "FormChangeControlViewHistory", "FormMarketingText", "FormPricingProfileManagement" }, opened);
+            Assert.Equal(new[] { "Windows", "Best seller" }, marketingRow);
             var assigned = (EntryDoorQuestionAssignmentList)dataAccess.Calls.Single(c => c.MethodName == "SaveEntryDoorQuestionAssignments").Args[0];
             Assert.Equal((sidelite, EntryDoorQuestionCategories.Slab, 1), (assigned.Single().QuestionID, assigned.Single().Category, assigned.Single().DefinitionOrder));
             instance.SetValue(null, null);

@@ -139,5 +139,21 @@ namespace WeltaRiaEditor
         internal static string EntryDoorQAAssignmentErrors { get { return Get("EntryDoorQAAssignmentErrors"); } }
         internal static string EntryDoorQAAssignmentWarnings { get { return Get("EntryDoorQAAssignmentWarnings"); } }
         internal static string EntryDoorQAAssignmentWarningsSave { get { return Get("EntryDoorQAAssignmentWarningsSave"); } }
+        internal static string BrandText { get { return Get("BrandText"); } }
+        internal static string LoadingMarketingData { get { return Get("LoadingMarketingData"); } }
+        internal static string LoadingProductTreeNodes { get { return Get("LoadingProductTreeNodes"); } }
+        internal static string MarketingTextColumnHeader1 { get { return Get("MarketingTextColumnHeader1"); } }
+        internal static string MarketingTextColumnHeader2 { get { return Get("MarketingTextColumnHeader2"); } }
+        internal static string MarketingTextColumnHeader3 { get { return Get("MarketingTextColumnHeader3"); } }
+        internal static string MarketingTextColumnHeader4 { get { return Get("MarketingTextColumnHeader4"); } }
+        internal static string MarketingTextColumnHeader5 { get { return Get("MarketingTextColumnHeader5"); } }
+        internal static string MarketingTextColumnId { get { return Get("MarketingTextColumnId"); } }
+        internal static string MarketingTextColumnName { get { return Get("MarketingTextColumnName"); } }
+        internal static string MarketingTextExceededCharactersInfoFormat { get { return Get("MarketingTextExceededCharactersInfoFormat"); } }
+        internal static string MarketingTextOrphanNodeRowHeader { get { return Get("MarketingTextOrphanNodeRowHeader"); } }
+        internal static string NoChangesMade { get { return Get("NoChangesMade"); } }
+        internal static string RetailProductCategory { get { return Get("RetailProductCategory"); } }
+        internal static string SavingData { get { return Get("SavingData"); } }
+        internal static string SeriesFamilyText { get { return Get("SeriesFamilyText"); } }
     }
 }
