@@ -544,7 +544,15 @@ namespace WeltaRiaEditor
         private void mnuPreferences_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuPreferencesXml_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuPricingProfilesManagement_Click(object sender, EventArgs e) { ShowScreen(() => new FormPricingProfileManagement(AppObject)); }
-        private void mnuRunConformanceRules_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuRunConformanceRules_Click(object sender, EventArgs e)
+        {
+            ShowScreen(() =>
+            {
+                FormSelectPKConformanceRulesToRun screen = new FormSelectPKConformanceRulesToRun();
+                screen.Initialize(AppObject, m_oAppObject);
+                return screen;
+            });
+        }
         private void mnuSettingsAlternateDescriptions_Click(object sender, EventArgs e)
         {
             ShowScreen(() =>

@@ -9,6 +9,8 @@ namespace TormeVex.PKConformanceRules
         public System.Guid UserID { get; set; }
         public int? BrandID { get; set; }
         public bool ForHotfixDatabase { get; set; }
+        public System.DateTime CreationTime { get; set; }
+        public int NumberOfRulesFailed { get; set; }
 
         /// <summary>The rules run in this session, which its report lists (045, 239).</summary>
         public PKConformanceRuleList RuleResults { get; } = new PKConformanceRuleList();

@@ -152,17 +152,43 @@ namespace WeltaRiaEditor.Program.Tests
             dataAccess.Answers["LoadAllQuestionGroups"] = new FullQuestionGroupList { new FullQuestionGroup { Questions = new FullQuestionList { new FullQuestion { QuestionID = sidelite, BackendName = "Sidelite", QuestionType = QuestionTypes.Binary } } } };
             dataAccess.Answers["GetAllTreeNodes"] = new ProductTreeNodeList { new ProductTreeNode { ID = 5, Name = "Windows" } };
             dataAccess.Answers["GetMarketingText"] = new List<ProductTreeMarketingText> { new ProductTreeMarketingText(5, TormeVex.InTreeTypes.ProductTreeNode, 0, "Best seller") };
+            // A conformance rule whose class is no rule: its run fails with the code's message.
+            dataAccess.Answers["GetPKConformanceRules"] = new TormeVex.PKConformanceRules.PKConformanceRuleList { new TormeVex.PKConformanceRules.PKConformanceRule { ID = 3, Assembly = "WeltaRiaEditor.dll", Class = "WeltaRiaEditor.NoRule" } };
+            typeof(EditorAppObject).GetProperty("ApplicationPath").SetValue(editor, AppDomain.CurrentDomain.BaseDirectory);
             FormMain form = OpenInMemory(editor);
             ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
             var opened = new List<string>();
             string[] marketingRow = null;
-            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "menuItemPricingAttributes", "mnuTemplatesEntryDoorSetupQuestions", "mnuChangeControlComments", "mnuViewChangesHistory", "marketingTextToolStripMenuItem", "mnuPricingProfilesManagement" })
+            object[] ruleRun = null;
+            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "menuItemPricingAttributes", "mnuTemplatesEntryDoorSetupQuestions", "mnuChangeControlComments", "mnuViewChangesHistory", "marketingTextToolStripMenuItem", "mnuRunConformanceRules", "mnuPricingProfilesManagement" })
                 MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f =>
                 {
                     // The marketing text screen's progress box closes once its load has read the tree and texts.
                     if (f is TormeVex.ZALDETIAThreadBox4)
                         return DialogResult.None;
                     opened.Add(f.GetType().Name);
+                    // Run Conformance Rules: the rule ticked and run; the run's window shows its result once the run ends.
+                    if (f is FormSelectPKConformanceRulesToRun)
+                    {
+                        f.BeginInvoke((Action)(() =>
+                        {
+                            ((TormeVex.CheckListWithCheckAll)f.Controls.Find("chklstConformanceRules", true)[0]).CheckedListBox.SetItemChecked(0, true);
+                            ((Button)f.Controls.Find("btnRun", true)[0]).PerformClick();
+                            f.DialogResult = DialogResult.Cancel;
+                        }));
+                        return DialogResult.None;
+                    }
+                    if (f is FormRunPKConformanceRulesAgainstDB)
+                    {
+                        var run = (Button)f.Controls.Find("btnRun", true)[0];
+                        for (int i = 0; i < 200 && !run.Enabled; i++)
+                        {
+                            Application.DoEvents();
+                            System.Threading.Thread.Sleep(10);
+                        }
+                        var result = ((DataGridView)f.Controls.Find("dgvRules", true)[0]).Rows[0];
+                        ruleRun = new[] { result.Cells[1].Value, result.Cells[3].Value };
+                    }
                     if (f is FormMarketingText)
                     {
                         var row = ((TenTec.Windows.iGridLib.iGrid)f.Controls.Find("igMarketingText", true)[0]).Rows[0];
@@ -208,7 +234,8 @@ namespace WeltaRiaEditor.Program.Tests
                     ((Button)f.Controls.Find("btnSave", true)[0]).PerformClick();
                     return DialogResult.OK;
                 });
-            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "PricingByGroup", "PricingCodes", "FormEntryDoorQuestionAssignment", "MessageBoxForm", "FormChangeControlComments", "FormChangeControlViewHistory", "FormMarketingText", "FormPricingProfileManagement" }, opened);
+            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "PricingByGroup", "PricingCodes", "FormEntryDoorQuestionAssignment", "MessageBoxForm", "FormChangeControlComments", "FormChangeControlViewHistory", "FormMarketingText", "FormSelectPKConformanceRulesToRun", "FormRunPKConformanceRulesAgainstDB", "FormPricingProfileManagement" }, opened);
+            Assert.Equal(new object[] { TormeVex.PKConformanceRules.RuleRunStatuses.Failed, "Could not create interface using assembly WeltaRiaEditor.dll and class WeltaRiaEditor.NoRule." }, ruleRun);
             Assert.Equal(new[] { "Windows", "Best seller" }, marketingRow);
             var assigned = (EntryDoorQuestionAssignmentList)dataAccess.Calls.Single(c => c.MethodName == "SaveEntryDoorQuestionAssignments").Args[0];
             Assert.Equal((sidelite, EntryDoorQuestionCategories.Slab, 1), (assigned.Single().QuestionID, assigned.Single().Category, assigned.Single().DefinitionOrder));

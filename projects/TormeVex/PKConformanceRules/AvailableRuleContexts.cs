@@ -9,6 +9,7 @@ namespace TormeVex.PKConformanceRules
         PKEditorPKTests,
         PKEditorUnitTests,
         PartsLibrary,
+        Production,
 
     }
 }

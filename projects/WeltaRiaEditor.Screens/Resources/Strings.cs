@@ -155,5 +155,16 @@ namespace WeltaRiaEditor
         internal static string RetailProductCategory { get { return Get("RetailProductCategory"); } }
         internal static string SavingData { get { return Get("SavingData"); } }
         internal static string SeriesFamilyText { get { return Get("SeriesFamilyText"); } }
+        internal static string ButtonLabelClose { get { return Get("ButtonLabelClose"); } }
+        internal static string ButtonLabelResumeRunningRules { get { return Get("ButtonLabelResumeRunningRules"); } }
+        internal static string ButtonLabelRunRules { get { return Get("ButtonLabelRunRules"); } }
+        internal static string ButtonLabelStopRunningRules { get { return Get("ButtonLabelStopRunningRules"); } }
+        internal static string ButtonToolTipClose { get { return Get("ButtonToolTipClose"); } }
+        internal static string ButtonToolTipResumeRunningRules { get { return Get("ButtonToolTipResumeRunningRules"); } }
+        internal static string ButtonToolTipRunRules { get { return Get("ButtonToolTipRunRules"); } }
+        internal static string ButtonToolTipStopRunningRules { get { return Get("ButtonToolTipStopRunningRules"); } }
+        internal static string ConformanceRulesCaption { get { return Get("ConformanceRulesCaption"); } }
+        internal static string FileSaved { get { return Get("FileSaved"); } }
+        internal static string NoReportAccess { get { return Get("NoReportAccess"); } }
     }
 }
