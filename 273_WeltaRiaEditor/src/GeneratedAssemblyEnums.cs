@@ -1582,6 +1582,7 @@ namespace WeltaRiaEditor
         CallSize,
     }
     
+#if EDITOR_TRANSLATIONTABLES // joined into WeltaRia.TranslationTables, the fuller copy the translator reads
     /// <summary>
     /// The list of table translations that a helper call can retrieve a translation from.
     /// </summary>
@@ -1672,6 +1673,7 @@ namespace WeltaRiaEditor
         CallSizeGridHeaders,
         ProductListKeywords,
     }
+#endif
     
     /// <summary>
     /// UnableToLoadSecurityXML is first, so it has value 0. A default-initialized field of this

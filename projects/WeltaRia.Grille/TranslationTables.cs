@@ -1,6 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>The tables whose text the translator translates; members count up from 0, new tables belong at the end.</summary>
+    [System.ComponentModel.TypeConverter(typeof(TormeVex.EnumToStringUsingDescription))]
     public enum TranslationTables
     {
         Answers,
@@ -146,6 +147,43 @@ namespace WeltaRia
         CustomDescriptionAttributes,
         StandardPKLibraryMessages,
         UserSpecifiedLabels,
-        DisplayMessages
+        DisplayMessages,
+        // the editor's own copy (273) joined here; its callers and 239's translations screen name these
+        MullValues,
+        Tree,
+        WindowDimensionAnswers,
+        Windows,
+        WrappingAnswers,
+        WrappingQuestionGroups,
+        WrappingQuestions,
+        MullQuestions,
+        Mulls,
+        WindowGroupDimensions,
+        GrilleQuestions,
+        WindowDimensionGroups,
+        WrappingQAGroups,
+        StandardPKMessages,
+        DetailDrawings,
+        [System.ComponentModel.Description("ProductDescriptions")]
+        NomenclatureVersionsToWindowSets,
+        RuleActions_Limitations,
+        LimitationDimLookupMessage,
+        LimitationNonDimLookupMessage,
+        LimitationRangeLookupMessage,
+        ProductTreeMarketingText,
+        GrilleAppAnswerHoverData,
+        WrappingAnswersHoverData,
+        GrilleAppTypeAnswerHoverData,
+        Steps,
+        ProductListKeywords,
+        Attribute,
+        PricingDimAttrPricing,
+        ListValues,
+        AttributeGroup,
+        Template,
+        RuleQuestionText,
+        MaterialDispName,
+        DropObject,
+        ConfiguratorSetting
     }
 }

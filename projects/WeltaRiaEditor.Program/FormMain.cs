@@ -605,7 +605,7 @@ namespace WeltaRiaEditor
         private void mnuToolsGenerateDiscountCodesForProfileSeries_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuToolsGenerateDiscountCodesForSeries_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuToolsImportTrackPoint_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuTranslator_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTranslator_Click(object sender, EventArgs e) { ShowScreen(() => new FormEditTranslations(m_oConfig)); }
         private void mnuViewChangesHistory_Click(object sender, EventArgs e)
         {
             ShowScreen(() =>

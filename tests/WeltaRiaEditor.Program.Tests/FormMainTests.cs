@@ -159,8 +159,8 @@ namespace WeltaRiaEditor.Program.Tests
             ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
             var opened = new List<string>();
             string[] marketingRow = null;
-            object[] ruleRun = null;
-            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "menuItemPricingAttributes", "mnuTemplatesEntryDoorSetupQuestions", "mnuChangeControlComments", "mnuViewChangesHistory", "marketingTextToolStripMenuItem", "mnuRunConformanceRules", "mnuPricingProfilesManagement" })
+            object[] ruleRun = null, translator = null;
+            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "menuItemPricingAttributes", "mnuTemplatesEntryDoorSetupQuestions", "mnuChangeControlComments", "mnuViewChangesHistory", "marketingTextToolStripMenuItem", "mnuRunConformanceRules", "mnuTranslator", "mnuPricingProfilesManagement" })
                 MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f =>
                 {
                     // The marketing text screen's progress box closes once its load has read the tree and texts.
@@ -188,6 +188,12 @@ namespace WeltaRiaEditor.Program.Tests
                         }
                         var result = ((DataGridView)f.Controls.Find("dgvRules", true)[0]).Rows[0];
                         ruleRun = new[] { result.Cells[1].Value, result.Cells[3].Value };
+                    }
+                    // The translator lists the translator's tables (the editor's and WeltaRia's, one enum); with no cultures configured it then says so.
+                    if (f is FormEditTranslations)
+                    {
+                        var tables = ((ComboBox)f.Controls.Find("cboTable", true)[0]).Items;
+                        translator = new object[] { tables.Contains(TranslationTables.Attribute), tables.Contains(TranslationTables.MullValues) };
                     }
                     if (f is FormMarketingText)
                     {
@@ -234,7 +240,8 @@ namespace WeltaRiaEditor.Program.Tests
                     ((Button)f.Controls.Find("btnSave", true)[0]).PerformClick();
                     return DialogResult.OK;
                 });
-            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "PricingByGroup", "PricingCodes", "FormEntryDoorQuestionAssignment", "MessageBoxForm", "FormChangeControlComments", "FormChangeControlViewHistory", "FormMarketingText", "FormSelectPKConformanceRulesToRun", "FormRunPKConformanceRulesAgainstDB", "FormPricingProfileManagement" }, opened);
+            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "PricingByGroup", "PricingCodes", "FormEntryDoorQuestionAssignment", "MessageBoxForm", "FormChangeControlComments", "FormChangeControlViewHistory", "FormMarketingText", "FormSelectPKConformanceRulesToRun", "FormRunPKConformanceRulesAgainstDB", "FormEditTranslations", "MessageBoxForm", "FormPricingProfileManagement" }, opened);
+            Assert.Equal(new object[] { true, true }, translator);
             Assert.Equal(new object[] { TormeVex.PKConformanceRules.RuleRunStatuses.Failed, "Could not create interface using assembly WeltaRiaEditor.dll and class WeltaRiaEditor.NoRule." }, ruleRun);
             Assert.Equal(new[] { "Windows", "Best seller" }, marketingRow);
             var assigned = (EntryDoorQuestionAssignmentList)dataAccess.Calls.Single(c => c.MethodName == "SaveEntryDoorQuestionAssignments").Args[0];

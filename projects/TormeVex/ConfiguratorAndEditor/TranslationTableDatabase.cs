@@ -4,6 +4,8 @@ namespace TormeVex.ConfiguratorAndEditor
     public enum TranslationTableDatabase
     {
         Main,
-        Quoting
+        Quoting,
+        // 239's translations screen: the catalog (ParadigmPlus) database, the main one
+        PPlus = Main
     }
 }
