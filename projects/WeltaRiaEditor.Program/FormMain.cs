@@ -406,7 +406,7 @@ namespace WeltaRiaEditor
         private void compileAndTestToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void customCalculationsToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void ManageExternalToolsMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void marketingTextToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void marketingTextToolStripMenuItem_Click(object sender, EventArgs e) { ShowScreen(() => new FormMarketingText(AppObject)); }
         private void menuItemClientToBrandMapping_Click(object sender, EventArgs e) { ShowScreen(() => new ClientToBrandMappingForm(m_oConfig.PartsConnectionString, m_oConfig.BraberenConnectionString, true)); }
         private void menuItemCompileAll_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuItemCreateFileCopyClipboardSetupCharges_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
@@ -544,7 +544,15 @@ namespace WeltaRiaEditor
         private void mnuPreferences_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuPreferencesXml_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuPricingProfilesManagement_Click(object sender, EventArgs e) { ShowScreen(() => new FormPricingProfileManagement(AppObject)); }
-        private void mnuRunConformanceRules_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuRunConformanceRules_Click(object sender, EventArgs e)
+        {
+            ShowScreen(() =>
+            {
+                FormSelectPKConformanceRulesToRun screen = new FormSelectPKConformanceRulesToRun();
+                screen.Initialize(AppObject, m_oAppObject);
+                return screen;
+            });
+        }
         private void mnuSettingsAlternateDescriptions_Click(object sender, EventArgs e)
         {
             ShowScreen(() =>
@@ -597,7 +605,7 @@ namespace WeltaRiaEditor
         private void mnuToolsGenerateDiscountCodesForProfileSeries_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuToolsGenerateDiscountCodesForSeries_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuToolsImportTrackPoint_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuTranslator_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuTranslator_Click(object sender, EventArgs e) { ShowScreen(() => new FormEditTranslations(m_oConfig)); }
         private void mnuViewChangesHistory_Click(object sender, EventArgs e)
         {
             ShowScreen(() =>

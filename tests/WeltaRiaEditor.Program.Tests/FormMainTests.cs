@@ -150,13 +150,56 @@ namespace WeltaRiaEditor.Program.Tests
             instance.SetValue(null, editor);
             Guid sidelite = Guid.NewGuid();
             dataAccess.Answers["LoadAllQuestionGroups"] = new FullQuestionGroupList { new FullQuestionGroup { Questions = new FullQuestionList { new FullQuestion { QuestionID = sidelite, BackendName = "Sidelite", QuestionType = QuestionTypes.Binary } } } };
+            dataAccess.Answers["GetAllTreeNodes"] = new ProductTreeNodeList { new ProductTreeNode { ID = 5, Name = "Windows" } };
+            dataAccess.Answers["GetMarketingText"] = new List<ProductTreeMarketingText> { new ProductTreeMarketingText(5, TormeVex.InTreeTypes.ProductTreeNode, 0, "Best seller") };
+            // A conformance rule whose class is no rule: its run fails with the code's message.
+            dataAccess.Answers["GetPKConformanceRules"] = new TormeVex.PKConformanceRules.PKConformanceRuleList { new TormeVex.PKConformanceRules.PKConformanceRule { ID = 3, Assembly = "WeltaRiaEditor.dll", Class = "WeltaRiaEditor.NoRule" } };
+            typeof(EditorAppObject).GetProperty("ApplicationPath").SetValue(editor, AppDomain.CurrentDomain.BaseDirectory);
             FormMain form = OpenInMemory(editor);
             ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
             var opened = new List<string>();
-            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "menuItemPricingAttributes", "mnuTemplatesEntryDoorSetupQuestions", "mnuChangeControlComments", "mnuViewChangesHistory", "mnuPricingProfilesManagement" })
+            string[] marketingRow = null;
+            object[] ruleRun = null, translator = null;
+            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "menuItemPricingAttributes", "mnuTemplatesEntryDoorSetupQuestions", "mnuChangeControlComments", "mnuViewChangesHistory", "marketingTextToolStripMenuItem", "mnuRunConformanceRules", "mnuTranslator", "mnuPricingProfilesManagement" })
                 MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f =>
                 {
+                    // The marketing text screen's progress box closes once its load has read the tree and texts.
+                    if (f is TormeVex.ZALDETIAThreadBox4)
+                        return DialogResult.None;
                     opened.Add(f.GetType().Name);
+                    // Run Conformance Rules: the rule ticked and run; the run's window shows its result once the run ends.
+                    if (f is FormSelectPKConformanceRulesToRun)
+                    {
+                        f.BeginInvoke((Action)(() =>
+                        {
+                            ((TormeVex.CheckListWithCheckAll)f.Controls.Find("chklstConformanceRules", true)[0]).CheckedListBox.SetItemChecked(0, true);
+                            ((Button)f.Controls.Find("btnRun", true)[0]).PerformClick();
+                            f.DialogResult = DialogResult.Cancel;
+                        }));
+                        return DialogResult.None;
+                    }
+                    if (f is FormRunPKConformanceRulesAgainstDB)
+                    {
+                        var run = (Button)f.Controls.Find("btnRun", true)[0];
+                        for (int i = 0; i < 200 && !run.Enabled; i++)
+                        {
+                            Application.DoEvents();
+                            System.Threading.Thread.Sleep(10);
+                        }
+                        var result = ((DataGridView)f.Controls.Find("dgvRules", true)[0]).Rows[0];
+                        ruleRun = new[] { result.Cells[1].Value, result.Cells[3].Value };
+                    }
+                    // The translator lists the translator's tables (the editor's and WeltaRia's, one enum); with no cultures configured it then says so.
+                    if (f is FormEditTranslations)
+                    {
+                        var tables = ((ComboBox)f.Controls.Find("cboTable", true)[0]).Items;
+                        translator = new object[] { tables.Contains(TranslationTables.Attribute), tables.Contains(TranslationTables.MullValues) };
+                    }
+                    if (f is FormMarketingText)
+                    {
+                        var row = ((TenTec.Windows.iGridLib.iGrid)f.Controls.Find("igMarketingText", true)[0]).Rows[0];
+                        marketingRow = new[] { (string)row.Cells[0].Value, (string)row.Cells[2].Value };
+                    }
                     // Entry door questions: the tree's question assigned to the slab, first in order, and saved.
                     if (f is FormEntryDoorQuestionAssignment)
                     {
@@ -197,7 +240,10 @@ namespace WeltaRiaEditor.Program.Tests
                     ((Button)f.Controls.Find("btnSave", true)[0]).PerformClick();
                     return DialogResult.OK;
                 });
-            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "PricingByGroup", "PricingCodes", "FormEntryDoorQuestionAssignment", "MessageBoxForm", "FormChangeControlComments", "FormChangeControlViewHistory", "FormPricingProfileManagement" }, opened);
+            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "PricingByGroup", "PricingCodes", "FormEntryDoorQuestionAssignment", "MessageBoxForm", "FormChangeControlComments", "FormChangeControlViewHistory", "FormMarketingText", "FormSelectPKConformanceRulesToRun", "FormRunPKConformanceRulesAgainstDB", "FormEditTranslations", "MessageBoxForm", "FormPricingProfileManagement" }, opened);
+            Assert.Equal(new object[] { true, true }, translator);
+            Assert.Equal(new object[] { TormeVex.PKConformanceRules.RuleRunStatuses.Failed, "Could not create interface using assembly WeltaRiaEditor.dll and class WeltaRiaEditor.NoRule." }, ruleRun);
+            Assert.Equal(new[] { "Windows", "Best seller" }, marketingRow);
             var assigned = (EntryDoorQuestionAssignmentList)dataAccess.Calls.Single(c => c.MethodName == "SaveEntryDoorQuestionAssignments").Args[0];
             Assert.Equal((sidelite, EntryDoorQuestionCategories.Slab, 1), (assigned.Single().QuestionID, assigned.Single().Category, assigned.Single().DefinitionOrder));
             instance.SetValue(null, null);

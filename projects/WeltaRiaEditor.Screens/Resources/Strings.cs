@@ -139,5 +139,32 @@ namespace WeltaRiaEditor
         internal static string EntryDoorQAAssignmentErrors { get { return Get("EntryDoorQAAssignmentErrors"); } }
         internal static string EntryDoorQAAssignmentWarnings { get { return Get("EntryDoorQAAssignmentWarnings"); } }
         internal static string EntryDoorQAAssignmentWarningsSave { get { return Get("EntryDoorQAAssignmentWarningsSave"); } }
+        internal static string BrandText { get { return Get("BrandText"); } }
+        internal static string LoadingMarketingData { get { return Get("LoadingMarketingData"); } }
+        internal static string LoadingProductTreeNodes { get { return Get("LoadingProductTreeNodes"); } }
+        internal static string MarketingTextColumnHeader1 { get { return Get("MarketingTextColumnHeader1"); } }
+        internal static string MarketingTextColumnHeader2 { get { return Get("MarketingTextColumnHeader2"); } }
+        internal static string MarketingTextColumnHeader3 { get { return Get("MarketingTextColumnHeader3"); } }
+        internal static string MarketingTextColumnHeader4 { get { return Get("MarketingTextColumnHeader4"); } }
+        internal static string MarketingTextColumnHeader5 { get { return Get("MarketingTextColumnHeader5"); } }
+        internal static string MarketingTextColumnId { get { return Get("MarketingTextColumnId"); } }
+        internal static string MarketingTextColumnName { get { return Get("MarketingTextColumnName"); } }
+        internal static string MarketingTextExceededCharactersInfoFormat { get { return Get("MarketingTextExceededCharactersInfoFormat"); } }
+        internal static string MarketingTextOrphanNodeRowHeader { get { return Get("MarketingTextOrphanNodeRowHeader"); } }
+        internal static string NoChangesMade { get { return Get("NoChangesMade"); } }
+        internal static string RetailProductCategory { get { return Get("RetailProductCategory"); } }
+        internal static string SavingData { get { return Get("SavingData"); } }
+        internal static string SeriesFamilyText { get { return Get("SeriesFamilyText"); } }
+        internal static string ButtonLabelClose { get { return Get("ButtonLabelClose"); } }
+        internal static string ButtonLabelResumeRunningRules { get { return Get("ButtonLabelResumeRunningRules"); } }
+        internal static string ButtonLabelRunRules { get { return Get("ButtonLabelRunRules"); } }
+        internal static string ButtonLabelStopRunningRules { get { return Get("ButtonLabelStopRunningRules"); } }
+        internal static string ButtonToolTipClose { get { return Get("ButtonToolTipClose"); } }
+        internal static string ButtonToolTipResumeRunningRules { get { return Get("ButtonToolTipResumeRunningRules"); } }
+        internal static string ButtonToolTipRunRules { get { return Get("ButtonToolTipRunRules"); } }
+        internal static string ButtonToolTipStopRunningRules { get { return Get("ButtonToolTipStopRunningRules"); } }
+        internal static string ConformanceRulesCaption { get { return Get("ConformanceRulesCaption"); } }
+        internal static string FileSaved { get { return Get("FileSaved"); } }
+        internal static string NoReportAccess { get { return Get("NoReportAccess"); } }
     }
 }
