@@ -45,7 +45,10 @@ namespace ZALDETIA.QuoteManagement
         public static void ChangeClientAndCheckPreferences(clsApplicationObject appObject, ref clsQuotation quote)
         {
             if (appObject.RemoteDataAccessSQL != null)
-                quote.ConfiguratorPreferencesXML = appObject.RemoteDataAccessSQL.GetClientPreferencesSerialized(quote.ClientID) ?? string.Empty;
+            {
+                quote.ConfiguratorPreferences = appObject.RemoteDataAccessSQL.GetClientPreferences(quote.ClientID)?.ConfiguratorPreferences;
+                ZALDETIA.HelperClasses.QuotePreferencesHelper.RegenerateQuotePreferencesXml(quote);
+            }
         }
     }
 }
