@@ -108,16 +108,20 @@ namespace SolvaNor.Tests
                 };
                 clsQuotation quote = Quote(1);
                 DatePicker picker = new DatePicker { Value = DateTime.Today.AddDays(3) };
+                // A zone that delivers on a day other than today (on a Wednesday the Wednesday zone would deliver today).
+                ClientDeliveryZone zone = DateTime.Today.DayOfWeek == DayOfWeek.Wednesday
+                    ? new ClientDeliveryZone { Name = "North", Thursday = true, CutoffTime = new TimeSpan(12, 0, 0), Reccurrence = RecurrenceType.Weekly }
+                    : WednesdayZone();
 
                 // With no days allowed from today on, only the order day stays open and the value is cleared.
-                SolvaNor.SetShipDateRestrictions(DateTime.Today, new List<ClientDeliveryZone> { WednesdayZone() }, picker, quote, appObject);
+                SolvaNor.SetShipDateRestrictions(DateTime.Today, new List<ClientDeliveryZone> { zone }, picker, quote, appObject);
                 Assert.Equal(DateTime.Today, picker.ExcludedDays.MinDate);
                 Assert.Equal(DateTime.Today, picker.ExcludedDays.MaxDate);
                 Assert.Empty((List<ValidShipDateInfo>)picker.Tag);
                 Assert.Equal(DateTime.MinValue, picker.Value);
 
                 quote.Rush = true;
-                SolvaNor.SetShipDateRestrictions(DateTime.Today, new List<ClientDeliveryZone> { WednesdayZone() }, picker, quote, appObject);
+                SolvaNor.SetShipDateRestrictions(DateTime.Today, new List<ClientDeliveryZone> { zone }, picker, quote, appObject);
                 Assert.Equal(DateTime.MaxValue, picker.ExcludedDays.MaxDate);
             }
             finally
