@@ -64,6 +64,12 @@ namespace WeltaRiaEditor
             clsApplicationConfiguration appConfig = new clsApplicationConfiguration(appPath);
             clsUser user = SignIn(args, appConfig);
             appObject = new clsApplicationObject { AppPath = appPath, AppConfig = appConfig, User = user };
+            // As the quoting client's sign-in: the local database, and the server's where the
+            // configuration names one; without it the user works on the local database only.
+            appObject.CreateLocalDataAccess(user.UserID);
+            user.LocalMode = string.IsNullOrEmpty(appConfig.SQLServerConnectionString);
+            if (!user.LocalMode)
+                appObject.CreateRemoteDataAccessSQL(true);
 
             if (!TerminalServicesStartup.DoTerminalServicesStartupProcessing(new TerminalServicesStartup.TerminalServicesStartupParameters(appObject, null),
                     runningTerminalServicesStartupProcessing, applicationName))

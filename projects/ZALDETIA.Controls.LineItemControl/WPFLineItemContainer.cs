@@ -20,13 +20,13 @@ namespace ZALDETIA.Controls.LineItemControl {
     /// <summary>The settings of the list now shown; null until a list is set up.</summary>
     public static LineItemControlSettings LineItemViewOption { get; set; }
 
-    private readonly List<LineItemDisplayData> m_Rows = new List<LineItemDisplayData>();
+    private readonly List<LineItemRow> m_Rows = new List<LineItemRow>();
 
     public event LineItemDoubleClickEventHandler LineItemDoubleClick;
     public event LineItemEditEventHandler LineItemDataEdited;
 
     public LineItemControlSettings Settings { get; private set; }
-    public LineItemDisplayData SelectedLineItem { get; private set; }
+    public LineItemRow SelectedLineItem { get; private set; }
 
     /// <summary>Takes the list's settings, which its rows read; the view flags are the list control's.</summary>
     public void Initialize(LineItemControlSettings settings, bool allowDragDrop, bool showHeader, bool readOnly) {
@@ -41,7 +41,6 @@ namespace ZALDETIA.Controls.LineItemControl {
     /// <summary>Selects the master's row; nothing is selected when the master is not in the list.</summary>
     public void SelectLineItemMaster(clsLineItemMaster lineItemMaster) {
       SelectedLineItem = m_Rows.FirstOrDefault(row => row.IsLineItemMaster && row.LineItemMaster == lineItemMaster);
-      SelectedLineItem?.LineItemSelected();
     }
 
     /// <summary>Builds the master's rows again from the master, in the same place of the list.</summary>
@@ -76,8 +75,18 @@ namespace ZALDETIA.Controls.LineItemControl {
         Settings.LineItemControlView = view;
     }
 
-    private IEnumerable<LineItemDisplayData> CreateRows(clsLineItemMaster lineItemMaster) {
-      var rows = new List<LineItemDisplayData> { CreateRow(lineItemMaster, null) };
+    /// <summary>
+    /// A row of the list: its master, and its line item (null on a master's row); 072's row data
+    /// (LineItemDisplayData) holds WPF types, which Mono cannot load.
+    /// </summary>
+    public class LineItemRow {
+      public clsLineItemMaster LineItemMaster { get; set; }
+      public clsLineItem LineItem { get; set; }
+      public bool IsLineItemMaster { get { return LineItem == null; } }
+    }
+
+    private IEnumerable<LineItemRow> CreateRows(clsLineItemMaster lineItemMaster) {
+      var rows = new List<LineItemRow> { CreateRow(lineItemMaster, null) };
       foreach (clsLineItem lineItem in lineItemMaster.LineItems) {
         rows.Add(CreateRow(lineItemMaster, lineItem));
         if (Settings != null && Settings.ShowFirstLIOnly)
@@ -86,12 +95,8 @@ namespace ZALDETIA.Controls.LineItemControl {
       return rows;
     }
 
-    private LineItemDisplayData CreateRow(clsLineItemMaster lineItemMaster, clsLineItem lineItem) {
-      var row = new LineItemDisplayData { LineItemMaster = lineItemMaster, LineItem = lineItem };
-      row.Selected += (sender, e) => SelectedLineItem = row;
-      row.MouseDoubleClick += (sender, e) => LineItemDoubleClick?.Invoke(lineItemMaster, lineItem);
-      row.Edited += (editType, data) => LineItemDataEdited?.Invoke(lineItemMaster, lineItem, editType, data);
-      return row;
+    private LineItemRow CreateRow(clsLineItemMaster lineItemMaster, clsLineItem lineItem) {
+      return new LineItemRow { LineItemMaster = lineItemMaster, LineItem = lineItem };
     }
   }
 }

@@ -57,6 +57,20 @@ namespace System.Data.SqlServerCe
             Inner.ChangeDatabase(databaseName);
         }
 
+        /// <summary>
+        /// The database file's schema collection of that name; its "Tables" name user tables TABLE,
+        /// as LocalDatabaseCopy reads them.
+        /// </summary>
+        public override DataTable GetSchema(string collectionName)
+        {
+            DataTable schema = Inner.GetSchema(collectionName);
+            if (schema.Columns.Contains("TABLE_TYPE"))
+                foreach (DataRow row in schema.Rows)
+                    if ((string)row["TABLE_TYPE"] == "table")
+                        row["TABLE_TYPE"] = "TABLE";
+            return schema;
+        }
+
         protected override DbTransaction BeginDbTransaction(IsolationLevel isolationLevel)
         {
             return Inner.BeginTransaction(isolationLevel);

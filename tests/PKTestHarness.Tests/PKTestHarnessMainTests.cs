@@ -1,15 +1,92 @@
+using System;
+using System.Collections.Generic;
+using System.Data.SQLite;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Windows.Forms;
 using WeltaRia.PKTestHarness;
 using Xunit;
+using ZALDETIA.ApplicationConfiguration;
 
 namespace PKTestHarness.Tests
 {
     /// <summary>The PK Test Harness as its program starts it: 272's PKTestHarnessMain.Main through the PK tools' start.</summary>
-    public class PKTestHarnessMainTests
+    public class PKTestHarnessMainTests : IDisposable
     {
+        private readonly string m_sApp = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar);
+        private readonly List<string> m_lRequests = new List<string>();
+        private HttpListener m_oService;
+
+        public void Dispose()
+        {
+            SQLiteConnection.ClearAllPools();
+            File.Delete(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName));
+            File.Delete(Path.Combine(m_sApp, "Braberen.sdf"));
+            m_oService?.Stop();
+        }
+
         [Fact]
         public void MainOutsideAClientFolderOnlySaysSo()
         {
             Assert.Equal("This program must be run from the client folder.", MessageBoxCloser.Run(() => PKTestHarnessMain.Main(new[] { "demo", "secret" })));
+        }
+
+        /// <summary>
+        /// Makes this test's folder a client folder: its local Braberen database (SQLite, as the
+        /// SQL Server Compact stand-in keeps it) with the window and door configurator's version,
+        /// and its secure service a local stand-in that signs the user in.
+        /// </summary>
+        private void MakeClientFolder()
+        {
+            int port = SoapService.Start(m_lRequests, "<AuthenticateUserSimpleResponse xmlns=\"http://tempuri.org/\"><AuthenticateUserSimpleResult>true"
+                + "</AuthenticateUserSimpleResult><userID>" + Guid.NewGuid() + "</userID><sessionID>s1</sessionID></AuthenticateUserSimpleResponse>", out m_oService);
+            File.WriteAllText(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName),
+                "<Configuration RemoteServer1=\"http://127.0.0.1:" + port + "\" SecureService=\"/SecureServices.asmx\" />");
+            using (var connection = new SQLiteConnection("Data Source=" + Path.Combine(m_sApp, "Braberen.sdf")))
+            {
+                connection.Open();
+                using (var command = connection.CreateCommand())
+                {
+                    Guid configuratorID = WeltaRia.UnitTestHelperRoutines.WindowAndDoorConfiguratorID;
+                    command.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
+                        "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
+                        "INSERT INTO Configurators VALUES ('" + configuratorID + "', 0, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
+                        "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 2, 'PK101');";
+                    command.ExecuteNonQuery();
+                }
+            }
+        }
+
+        [Fact]
+        public void MainInAClientFolderSignsInAndOpensTheHarnessOverTheLocalDatabase()
+        {
+            MakeClientFolder();
+            List<string> versions = null, locations = null;
+            List<string> said;
+            using (Timer closer = new Timer { Interval = 50 })
+            {
+                closer.Tick += (s, e) =>
+                {
+                    FormNewTestHarness main = Application.OpenForms.OfType<FormNewTestHarness>().FirstOrDefault(f => f.Visible);
+                    if (main != null && !Application.OpenForms.Cast<Form>().Any(f => f.Modal))
+                    {
+                        closer.Stop();
+                        versions = ((ComboBox)main.Controls.Find("comboBoxPKVersion", true)[0]).Items.Cast<object>().Select(v => v.ToString()).ToList();
+                        locations = ((ComboBox)main.Controls.Find("comboBoxDatabaseLocation", true)[0]).Items.Cast<object>().Select(v => v.ToString()).ToList();
+                        main.Close();
+                    }
+                };
+                closer.Start();
+                said = MessageBoxCloser.Answer(() => PKTestHarnessMain.Main(new[] { "demo", "secret" }), f => DialogResult.OK);
+            }
+            Assert.Equal(new string[0], said);
+            Assert.Contains("<password>secret</password>", m_lRequests[0]);
+            // The local database's version of the window and door configurator follows the test version.
+            Assert.Equal(2, versions.Count);
+            Assert.Contains("101", versions[1]);
+            // Without a server database the user works on the local one only.
+            Assert.Equal(1, locations.Count);
         }
     }
 }

@@ -161,7 +161,7 @@ namespace TormeVex.Quotation
         public InsuranceChargeList InsuranceCharges { get; set; }
         public bool RemoveOrderHolds { get; set; }
         public DateTime LastQuoteHeaderChange { get; set; }
-        public SetupChargeList SetupCharges { get; set; }
+        public SetupChargeList SetupCharges { get; set; } = new SetupChargeList();
         public QuoteWarrantyInfo WarrantyInfo { get; set; }
         public bool ForceReorderFromVendor { get; set; }
         public DateTime StartQuoteDate { get; set; }
@@ -171,7 +171,7 @@ namespace TormeVex.Quotation
         public DateTime StopOrderDate { get; set; }
         public DateTime StopShipDate { get; set; }
         public bool ManagedAccessoriesDirty { get; set; }
-        public List<ManagedAccessory> ManagedAccessories { get; set; }
+        public List<ManagedAccessory> ManagedAccessories { get; set; } = new List<ManagedAccessory>();
         public string Preferences { get; set; }
         public bool QuoteHeaderFieldsChanged { get; set; }
         public int WindowStore { get; set; }
