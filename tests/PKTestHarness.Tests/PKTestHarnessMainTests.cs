@@ -4,10 +4,14 @@ using System.Data.SQLite;
 using System.IO;
 using System.Linq;
 using System.Net;
+using System.Reflection;
 using System.Windows.Forms;
+using WeltaRia;
 using WeltaRia.PKTestHarness;
+using WeltaRiaEditor;
 using Xunit;
 using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
 
 namespace PKTestHarness.Tests
 {
@@ -87,6 +91,38 @@ namespace PKTestHarness.Tests
             Assert.Contains("101", versions[1]);
             // Without a server database the user works on the local one only.
             Assert.Equal(1, locations.Count);
+        }
+
+        /// <summary>Clicks the form's menu item of that name (in its menus or the toolbar's drop-downs) and returns what it showed.</summary>
+        private static List<string> Click(Form form, string item, Func<Form, DialogResult> answer)
+        {
+            var menuItem = (ToolStripItem)form.GetType().GetField(item, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+            return MessageBoxCloser.Answer(() => menuItem.PerformClick(), answer);
+        }
+
+        [Fact]
+        public void ALineLoadedFromTheClipboardShowsItsUnitXml()
+        {
+            MakeClientFolder();
+            PKToolsConfig config;
+            clsApplicationObject appObject;
+            Assert.True(PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKTestHarness, null, "", "", "", "", "", out config, out appObject));
+            using (FormNewTestHarness form = new FormNewTestHarness(config, appObject, null, default(ZALDETIA.PKTesting.TestHarnessExecutionMode), null))
+            {
+                form.Show();
+                // Without a line the view asks for one.
+                Assert.Equal(new[] { "Select a line first." }, Click(form, "menuItemViewUnitXML", f => DialogResult.OK));
+                string unit = "<windowgroup PKVersion=\"101\"><wsid Value=\"7\" /></windowgroup>";
+                Clipboard.SetText(unit);
+                Click(form, "mnuLoadLineFromPpxClipboard", f => DialogResult.OK);
+                string shown = null;
+                Click(form, "menuItemViewUnitXML", f =>
+                {
+                    shown = f.Controls.Find("richTextBox1", true).Single().Text;
+                    return DialogResult.OK;
+                });
+                Assert.Equal(unit, shown);
+            }
         }
     }
 }
