@@ -1,0 +1,140 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Data.SQLite;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Reflection;
+using System.Windows.Forms;
+using TormeVex.Quotation;
+using WeltaRia;
+using WeltaRia.PKTestHarness;
+using WeltaRiaEditor;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
+
+namespace PKTestHarness.Tests
+{
+    /// <summary>
+    /// The harness's My Build line through the configurator, over the brand of tests/ZALDETIA.CallOldParadigm.Tests
+    /// (its ConfiguratorOverABrand: a local database of the window and door configurator's version 101, and the
+    /// version's brand database and PK scripts in PK101, where the harness looks: beside the program).
+    /// </summary>
+    public class NewLineThroughTheConfiguratorTests : IDisposable
+    {
+        private readonly string m_sApp = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar);
+        private readonly string m_sFixture = Path.Combine(Path.GetTempPath(), "harnessbrand" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+        private readonly string m_sPKRoot = Path.Combine(Application.StartupPath, "PK101");
+        private HttpListener m_oService;
+
+        public void Dispose()
+        {
+            SQLiteConnection.ClearAllPools();
+            File.Delete(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName));
+            File.Delete(Path.Combine(m_sApp, "Braberen.sdf"));
+            if (Directory.Exists(m_sFixture)) Directory.Delete(m_sFixture, true);
+            if (Directory.Exists(m_sPKRoot)) Directory.Delete(m_sPKRoot, true);
+            m_oService?.Stop();
+        }
+
+        /// <summary>This test's folder as a client folder over the fixture's brand, its secure service signing the user in.</summary>
+        private void MakeClientFolderOverABrand()
+        {
+            int port = SoapService.Start(new List<string>(), "<AuthenticateUserSimpleResponse xmlns=\"http://tempuri.org/\"><AuthenticateUserSimpleResult>true"
+                + "</AuthenticateUserSimpleResult><userID>" + Guid.NewGuid() + "</userID><sessionID>s1</sessionID></AuthenticateUserSimpleResponse>", out m_oService);
+            File.WriteAllText(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName),
+                "<Configuration RemoteServer1=\"http://127.0.0.1:" + port + "\" SecureService=\"/SecureServices.asmx\" />");
+            Directory.CreateDirectory(m_sFixture);
+            Assembly fixture = Assembly.LoadFrom(Path.GetFullPath(Path.Combine(m_sApp, "..", "..", "..", "ZALDETIA.CallOldParadigm.Tests", "bin", "Debug", "ZALDETIA.CallOldParadigm.Tests.dll")));
+            fixture.GetType("ZALDETIA.CallOldParadigm.Tests.CallConfiguratorTests").GetMethod("ConfiguratorOverABrand", BindingFlags.NonPublic | BindingFlags.Static)
+                .Invoke(null, new object[] { m_sFixture, m_sPKRoot });
+            SQLiteConnection.ClearAllPools();
+            // The fixture's local database is the client folder's, its configurator the one the harness lists.
+            File.Copy(m_sFixture + "BrabeRen.db3", Path.Combine(m_sApp, "Braberen.sdf"));
+            using (var connection = new SQLiteConnection("Data Source=" + Path.Combine(m_sApp, "Braberen.sdf")))
+            using (var command = connection.CreateCommand())
+            {
+                connection.Open();
+                command.CommandText = "UPDATE Configurators SET ConfiguratorID = @id; UPDATE Versions SET ConfiguratorID = @id;" +
+                    "CREATE TABLE PKDLLList (ConfiguratorType INT, PKVersion INT, DLLListXML TEXT)";
+                command.Parameters.AddWithValue("@id", UnitTestHelperRoutines.WindowAndDoorConfiguratorID.ToString());
+                command.ExecuteNonQuery();
+            }
+        }
+
+        private static List<string> Click(Form form, string item, Func<Form, DialogResult> answer)
+        {
+            var menuItem = (ToolStripItem)form.GetType().GetField(item, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+            return MessageBoxCloser.Answer(() => menuItem.PerformClick(), answer);
+        }
+
+        [Fact]
+        public void MyBuildOverTheTestVersionSaysItsLocalTestDatabaseIsMissing()
+        {
+            MakeClientFolderOverABrand();
+            PKToolsConfig config;
+            clsApplicationObject appObject;
+            Assert.True(PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKTestHarness, null, "", "", "", "", "", out config, out appObject));
+            using (FormNewTestHarness form = new FormNewTestHarness(config, appObject, null, default(ZALDETIA.PKTesting.TestHarnessExecutionMode), null))
+            {
+                form.Show();
+                // The test version is selected at the start; no test PK stands beside the program.
+                List<string> said = Click(form, "toolStripButtonMyBuild", f => DialogResult.OK);
+                Assert.Equal("My Build", said[0]);
+                Assert.Equal("The local test database " + Path.Combine(Application.StartupPath, "Configurators\\PP\\PP1", "PK-1") + " is missing.", said[1]);
+            }
+        }
+
+        [Fact(Skip = "Stops outside the harness: the local store's versions carry no CompiledPKDLLType (ZALDETIA.LocalDataAccess GetConfiguratorVersions), "
+            + "the harness's data methods (Direct, Messaging, XML, OLE) are none the brand's data access reads (WeltaRia PKDataMethods), "
+            + "and a line item's serialization drops its BOMXML (TormeVex clsLineItemMaster)")]
+        public void MyBuildsNameValuesMakeALineThroughTheConfiguratorWithItsUnitXmlAndBOM()
+        {
+            MakeClientFolderOverABrand();
+            PKToolsConfig config;
+            clsApplicationObject appObject;
+            Assert.True(PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKTestHarness, null, "", "", "", "", "", out config, out appObject));
+            using (FormNewTestHarness form = new FormNewTestHarness(config, appObject, null, default(ZALDETIA.PKTesting.TestHarnessExecutionMode), null))
+            {
+                form.Show();
+                // The user picks the local database's version 101 (after the test version).
+                ((ComboBox)form.Controls.Find("comboBoxPKVersion", true)[0]).SelectedIndex = 1;
+                // My Build's unit: the brand's window set 7, its colour answered by name.
+                List<string> said = Click(form, "toolStripButtonMyBuild", f =>
+                {
+                    if (!(f is FormMyBuild)) return DialogResult.OK;
+                    var data = (DataSet)f.GetType().GetField("_mainData", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(f);
+                    data.Tables[0].Rows.Add("1");
+                    data.Tables[1].Rows.Add("1", "WindowsetID", "7");
+                    data.Tables[1].Rows.Add("1", "COLOR", "BLACK");
+                    return DialogResult.OK;
+                });
+                var quote = (clsQuotation)form.GetType().GetField("oQuote", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+                Assert.True(1 == quote.LineItemMasters.Count, string.Join("\n", said));
+                clsLineItemMaster line = quote.LineItemMasters[0];
+                Assert.Equal("Double Hung, Black", line.LineItems[0].Description);
+                Assert.Equal(140f, line.LineItems[0].DealerPrice);
+
+                string shown = null;
+                Click(form, "menuItemViewUnitXML", f =>
+                {
+                    shown = f.Controls.Find("richTextBox1", true).Single().Text;
+                    return DialogResult.OK;
+                });
+                Assert.Contains("<answername Value=\"Black\" />", shown);
+
+                // The BOM of the line: the configurator's, after its timing.
+                shown = null;
+                Click(form, "actionsBomGenerateToolStripMenuItem", f =>
+                {
+                    shown = f.Controls.Find("richTextBox1", true).SingleOrDefault()?.Text ?? shown;
+                    return DialogResult.OK;
+                });
+                Guid unit = line.LineItems[0].LineItemID;
+                Assert.Equal("<MultiLevelBOM><LineItem ID=\"" + unit + "\"><Unit ID=\"" + unit + "\" /></LineItem></MultiLevelBOM>", shown);
+            }
+        }
+    }
+}
