@@ -86,55 +86,5 @@ namespace PKTestHarness.Tests
                 Assert.Equal("The local test database " + Path.Combine(Application.StartupPath, "Configurators\\PP\\PP1", "PK-1") + " is missing.", said[1]);
             }
         }
-
-        [Fact(Skip = "Stops outside the harness: the local store's versions carry no CompiledPKDLLType (ZALDETIA.LocalDataAccess GetConfiguratorVersions), "
-            + "the harness's data methods (Direct, Messaging, XML, OLE) are none the brand's data access reads (WeltaRia PKDataMethods), "
-            + "and a line item's serialization drops its BOMXML (TormeVex clsLineItemMaster)")]
-        public void MyBuildsNameValuesMakeALineThroughTheConfiguratorWithItsUnitXmlAndBOM()
-        {
-            MakeClientFolderOverABrand();
-            PKToolsConfig config;
-            clsApplicationObject appObject;
-            Assert.True(PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKTestHarness, null, "", "", "", "", "", out config, out appObject));
-            using (FormNewTestHarness form = new FormNewTestHarness(config, appObject, null, default(ZALDETIA.PKTesting.TestHarnessExecutionMode), null))
-            {
-                form.Show();
-                // The user picks the local database's version 101 (after the test version).
-                ((ComboBox)form.Controls.Find("comboBoxPKVersion", true)[0]).SelectedIndex = 1;
-                // My Build's unit: the brand's window set 7, its colour answered by name.
-                List<string> said = Click(form, "toolStripButtonMyBuild", f =>
-                {
-                    if (!(f is FormMyBuild)) return DialogResult.OK;
-                    var data = (DataSet)f.GetType().GetField("_mainData", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(f);
-                    data.Tables[0].Rows.Add("1");
-                    data.Tables[1].Rows.Add("1", "WindowsetID", "7");
-                    data.Tables[1].Rows.Add("1", "COLOR", "BLACK");
-                    return DialogResult.OK;
-                });
-                var quote = (clsQuotation)form.GetType().GetField("oQuote", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
-                Assert.True(1 == quote.LineItemMasters.Count, string.Join("\n", said));
-                clsLineItemMaster line = quote.LineItemMasters[0];
-                Assert.Equal("Double Hung, Black", line.LineItems[0].Description);
-                Assert.Equal(140f, line.LineItems[0].DealerPrice);
-
-                string shown = null;
-                Click(form, "menuItemViewUnitXML", f =>
-                {
-                    shown = f.Controls.Find("richTextBox1", true).Single().Text;
-                    return DialogResult.OK;
-                });
-                Assert.Contains("<answername Value=\"Black\" />", shown);
-
-                // The BOM of the line: the configurator's, after its timing.
-                shown = null;
-                Click(form, "actionsBomGenerateToolStripMenuItem", f =>
-                {
-                    shown = f.Controls.Find("richTextBox1", true).SingleOrDefault()?.Text ?? shown;
-                    return DialogResult.OK;
-                });
-                Guid unit = line.LineItems[0].LineItemID;
-                Assert.Equal("<MultiLevelBOM><LineItem ID=\"" + unit + "\"><Unit ID=\"" + unit + "\" /></LineItem></MultiLevelBOM>", shown);
-            }
-        }
     }
 }
