@@ -7,7 +7,12 @@ namespace TenTec.Windows.iGridLib
         /// <summary>Adds a row at the end at the pattern's level, its cells' back colour the pattern style's.</summary>
         public iGRow Add(iGRowPattern pattern)
         {
-            iGRow row = Add();
+            return ApplyPattern(Add(), pattern);
+        }
+
+        /// <summary>The row at the pattern's level, its cells' back colour the pattern style's.</summary>
+        private static iGRow ApplyPattern(iGRow row, iGRowPattern pattern)
+        {
             row.Level = pattern.Level;
             if (pattern.CellStyle != null)
             {

@@ -86,14 +86,9 @@ namespace TenTec.Windows.iGridLib
         {
             m_oOwner.Grid.Rows.Insert(index, 1);
             DataGridViewRow gridRow = m_oOwner.Grid.Rows[index];
-            iGRow row = new iGRow(m_oOwner, gridRow) { Level = pattern.Level };
+            iGRow row = new iGRow(m_oOwner, gridRow);
             gridRow.Tag = row;
-            if (pattern.CellStyle != null)
-            {
-                row.CellStyle.BackColor = pattern.CellStyle.BackColor;
-                row.ApplyBackColor();
-            }
-            return row;
+            return ApplyPattern(row, pattern);
         }
     }
 
