@@ -189,11 +189,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public void DeleteMarketingText(IEnumerable<ProductTreeMarketingText> dataToDelete)
-        {
-            throw new NotImplementedException();
-        }
-
         public void DeleteMullOptionsForMullValue(Guid mullValueID, List<int> mullOptionIDs)
         {
             throw new NotImplementedException();
@@ -255,11 +250,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public void EditGrilleQuestionGroup(GrilleQuestionGroup grilleQuestionGroup)
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<RoomAnswer> GetAllCategories()
         {
             throw new NotImplementedException();
         }
@@ -509,11 +499,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public IEnumerable<ProductTreeMarketingText> GetMarketingText()
-        {
-            throw new NotImplementedException();
-        }
-
         public int GetMaxLayoutAnswersOrderUseOrder()
         {
             throw new NotImplementedException();
@@ -620,11 +605,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public WindowSetInTreeList GetWindowSetsForProductFiltering()
-        {
-            throw new NotImplementedException();
-        }
-
-        public WindowSetInTreeList GetWindowSetsForTree()
         {
             throw new NotImplementedException();
         }
@@ -740,11 +720,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public bool SaveLooks(Looks looks, List<Ratios> ratioList, List<LooksToBaseLooks> baseLookList, LayoutAnswers layoutAnswers)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void SaveMarketingText(IEnumerable<ProductTreeMarketingText> dataToSave)
         {
             throw new NotImplementedException();
         }

@@ -1,0 +1,51 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using TenTec.Windows.iGridLib;
+using WeltaRiaEditor.Tests;
+using Xunit;
+
+namespace WeltaRiaEditor.Screens.Tests
+{
+    public class MarketingTextTests
+    {
+        [Fact]
+        public void MarketingTextSavesTheEditedTextsAndDeletesTheClearedOneThroughTheDataAccess()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetAllTreeNodes"] = new ProductTreeNodeList { new ProductTreeNode { ID = 5, Name = "Windows" } };
+            dataAccess.Answers["GetMarketingText"] = new List<ProductTreeMarketingText>
+            {
+                new ProductTreeMarketingText(5, TormeVex.InTreeTypes.ProductTreeNode, 0, "Best seller"),
+                new ProductTreeMarketingText(5, TormeVex.InTreeTypes.ProductTreeNode, 1, "Old"),
+            };
+            EditorAppObject editor = EditorMemory.Editor(dataAccess);
+            typeof(EditorAppObject).GetProperty("ChangeControl").SetValue(editor, new WeltaRiaEditor.TemplatesLogicCore.PKChangeControl(1, Guid.NewGuid(), "demo", editor.DataAccess));
+            // The progress box hides itself once the worker is done; the message boxes are answered.
+            Func<Form, DialogResult> answer = f => f is TormeVex.ZALDETIAThreadBox4 ? DialogResult.None : DialogResult.OK;
+            using (var form = new FormMarketingText(editor))
+            {
+                MessageBoxCloser.Answer(() => form.Show(), answer);
+                // Mono leaves a form shown modeless disabled once the modal progress box it opened is hidden.
+                form.Enabled = true;
+                var grid = (iGrid)form.Controls.Find("igMarketingText", true)[0];
+                MethodInfo commit = typeof(FormMarketingText).GetMethod("igMarketingText_BeforeComitEdit", BindingFlags.NonPublic | BindingFlags.Instance);
+                // The first text changed, the second cleared, a third typed: as the grid commits each edit.
+                foreach (var (col, text) in new[] { (2, "Top seller"), (3, ""), (4, "New") })
+                {
+                    commit.Invoke(form, new object[] { grid, new iGBeforeCommitEditEventArgs(0, col, text, text, -1, null, null) });
+                    grid.Cells[0, col].Value = text;
+                }
+                List<string> said = MessageBoxCloser.Answer(() => ((Button)form.Controls.Find("btnSave", true)[0]).PerformClick(), answer);
+                Assert.Contains("Successfully saved.", said);
+            }
+            var saved = (IEnumerable<ProductTreeMarketingText>)dataAccess.Calls.Single(c => c.MethodName == "SaveMarketingText").Args[0];
+            Assert.Equal(new[] { "5 3 0 Top seller", "5 3 2 New" }, saved.Select(t => $"{t.TreeNodeID} {(int)t.NodeType} {t.DisplayOrder} {t.Text}"));
+            var deleted = (IEnumerable<ProductTreeMarketingText>)dataAccess.Calls.Single(c => c.MethodName == "DeleteMarketingText").Args[0];
+            Assert.Equal(new[] { "5 3 1 " }, deleted.Select(t => $"{t.TreeNodeID} {(int)t.NodeType} {t.DisplayOrder} {t.Text}"));
+            Assert.Contains(dataAccess.Calls, c => c.MethodName == "SaveChangeControlChange");
+        }
+    }
+}
