@@ -2,6 +2,7 @@ using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using TormeVex;
 using TormeVex.Quotation;
+using ZALDETIA.Controls.RenderControl;
 using ZALDETIA.Controls.RenderControl.Primes;
 using ZALDETIA.IInvoiceCreator;
 using ZALDETIA.Reporting;
@@ -46,7 +47,7 @@ namespace TalsaVel
                 var reportOption = new ReportOptions();
                 // The full report list is passed to the export call alongside the chosen report
                 // definition.
-                ActiveReportList activeReports = m_oAppObject.LocalDataAccess.GetAllActiveReports((List<Guid>)null, false, m_oAppObject.AppConfig.ManufacturerSeeAllReports, new List<ReportQuoteNum> { null });
+                ActiveReportList activeReports = m_oAppObject.LocalDataAccess.GetAllActiveReports((List<Guid>)null, false, m_oAppObject.AppConfig.ManufacturerSeeAllReports, new List<ReportQuoteNum?> { null });
                 // Nothing is exported when ReportName is unset or matches no active report; the
                 // method then returns without error.
                 ActiveReport activeReport = m_oAppObject.LocalDataAccess.GetActiveReport(m_sReportName);

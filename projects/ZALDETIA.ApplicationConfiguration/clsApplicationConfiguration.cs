@@ -186,6 +186,8 @@ namespace ZALDETIA.ApplicationConfiguration
         public int ActiveReportsTimeout { get; private set; }
         /// <summary>Whether the report viewer shows the buttons that e-mail the report and print the special order contract.</summary>
         public bool DisplaySpecialReportButtons { get; private set; }
+        /// <summary>Whether a manufacturer's users are offered every report (178's PDF export hands it to the local store's report list).</summary>
+        public bool ManufacturerSeeAllReports { get; private set; }
         /// <summary>What the system calls a retail quote, and a contact.</summary>
         public string SystemNameRetailQuoteSingularCaps { get; private set; } = string.Empty;
         public string SystemNameContactSingular { get; private set; } = string.Empty;
@@ -373,6 +375,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "UseEmailQueueForReports": UseEmailQueueForReports = bValue; break;
                 case "ActiveReportsTimeout": if (bIsInt) ActiveReportsTimeout = iValue; break;
                 case "DisplaySpecialReportButtons": DisplaySpecialReportButtons = bValue; break;
+                case "ManufacturerSeeAllReports": ManufacturerSeeAllReports = bValue; break;
                 case "SystemNameRetailQuoteSingularCaps": SystemNameRetailQuoteSingularCaps = sValue; break;
                 case "SystemNameContactSingular": SystemNameContactSingular = sValue; break;
                 case "ExternalUserAlwaysSaveQuotesLocalOnly": ExternalUserAlwaysSaveQuotesLocalOnly = bValue; break;

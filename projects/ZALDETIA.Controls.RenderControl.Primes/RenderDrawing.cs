@@ -11,10 +11,17 @@ namespace ZALDETIA.Controls.RenderControl
         public bool RemoveLeadingSpace { get; set; }
         public bool HideDimensions { get; set; }
         public bool HideTextPrimes { get; set; }
+        public bool WireOnly { get; set; }
+        public bool BlackOnWhite { get; set; }
         public int Margin { get; set; }
         public ArrayList PrimeContainers { get; set; }
 
         public void DrawOnMe(Graphics graphics, int width, int height, bool fitToSize, bool antiAlias)
+        {
+        }
+
+        /// <summary>As above, on the background colour, with the layers shown (all when null) and the settings given.</summary>
+        public void DrawOnMe(Graphics graphics, int width, int height, bool fitToSize, bool antiAlias, Color backgroundColor, ArrayList layers, ZALDETIA.Controls.RenderControl.Primes.RenderParams renderParams)
         {
         }
 

@@ -1,8 +1,15 @@
 using System.Collections.Generic;
 using TormeVex;
+using ZALDETIA.ActiveReports;
 
-namespace ZALDETIA.ActiveReports
+namespace ZALDETIA.Reporting
 {
+    /// <summary>The files a report is exported to (178's PDF export names PDF).</summary>
+    public enum ReportExportTypes
+    {
+        PDF
+    }
+
     public static class ReportHelper
     {
         /// <summary>
@@ -19,6 +26,25 @@ namespace ZALDETIA.ActiveReports
             }
             oReport.RunReport(TimeoutSeconds, InBackground);
             return oReport;
+        }
+
+        /// <summary>
+        /// Runs the report as GenerateReport does, on a worker (a failure or the timeout is thrown),
+        /// and writes its pages to ExportFileName in the export type.
+        /// </summary>
+        public static void RunAndExportReport(ReportExportTypes ExportType, string Path, bool LoadSubReports, string XMLDefinition, string RecordSetPattern, ActiveReportList AllActiveReports,
+            string ExportFileName, ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences, int? TimeoutSeconds)
+        {
+            ActiveReportWrapper oReport = GenerateReport(Path, LoadSubReports, XMLDefinition, RecordSetPattern, AllActiveReports, true, LayoutType, ScriptReferences, TimeoutSeconds);
+            try
+            {
+                if (ExportType == ReportExportTypes.PDF)
+                    oReport.GetDocument().ExportPDFToFile(ExportFileName);
+            }
+            finally
+            {
+                DisposeReport(ref oReport);
+            }
         }
 
         /// <summary>Disposes the report, if any, and clears the reference.</summary>
