@@ -10,9 +10,9 @@ namespace WeltaRia.ClientApplication
 {
     /// <summary>
     /// The standard quote header control (in no part; written from 071's copy, which builds it in
-    /// the background for a quote): the quote header's fields (the elements of its header XML) as
-    /// name/value pairs, written back by AcquireDirtyData. No part says which fields a copy or a
-    /// PK update resets, nor where the client's discount is kept (-1: none).
+    /// the background for a quote): the quote header's fields (QuoteHeaderData/QuoteHeader's elements
+    /// and their Value, as the programming points read them) as name/value pairs, written back by
+    /// AcquireDirtyData. No part says which fields a copy or a PK update resets, nor where the client's discount is kept (-1: none).
     /// </summary>
     public class QuoteHeaderControl : UserControl
     {
@@ -35,8 +35,8 @@ namespace WeltaRia.ClientApplication
                 return;
             XmlDocument header = new XmlDocument { XmlResolver = null };
             header.LoadXml(quote.QuoteHeader.QuoteHeaderXML);
-            foreach (XmlElement field in header.DocumentElement.SelectNodes("*"))
-                ConfiguratorValues.Add(new clsNameValue(field.Name, field.InnerText));
+            foreach (XmlElement field in header.DocumentElement.SelectNodes("QuoteHeaderData/QuoteHeader/*"))
+                ConfiguratorValues.Add(new clsNameValue(field.Name, field.GetAttribute("Value")));
         }
 
         public void UpdateQuoteForCopy()
@@ -52,12 +52,11 @@ namespace WeltaRia.ClientApplication
         {
             if (ConfiguratorValues.Count == 0)
                 return;
-            if (Quote.QuoteHeader == null)
-                Quote.QuoteHeader = new clsQuoteHeader();
             XmlDocument header = new XmlDocument { XmlResolver = null };
-            header.LoadXml(string.IsNullOrEmpty(Quote.QuoteHeader.QuoteHeaderXML) ? "<QuoteHeader />" : Quote.QuoteHeader.QuoteHeaderXML);
+            header.LoadXml(Quote.QuoteHeader.QuoteHeaderXML);
+            XmlElement fields = (XmlElement)header.DocumentElement.SelectSingleNode("QuoteHeaderData/QuoteHeader");
             foreach (clsNameValue field in ConfiguratorValues)
-                (header.DocumentElement[field.Name] ?? (XmlElement)header.DocumentElement.AppendChild(header.CreateElement(field.Name))).InnerText = field.Value;
+                (fields[field.Name] ?? (XmlElement)fields.AppendChild(header.CreateElement(field.Name))).SetAttribute("Value", field.Value);
             Quote.QuoteHeader.QuoteHeaderXML = header.DocumentElement.OuterXml;
         }
     }

@@ -372,6 +372,7 @@ namespace ParadigmPlus.Tests
             clsQuotation oQuote = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuotationName = sName, Status = QuoteStatus.Open };
             oQuote.AddLineItemMaster(new clsLineItemMaster(1) { Description = "Picture window", Quantity = 2 });
             oQuote.AddLineItemMaster(new clsLineItemMaster(2) { Description = "Casement", Quantity = 1 });
+            oQuote.QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><RouteCode Name=\"RouteCode\" Value=\"R7\" /></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>" };
             Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oQuote, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
             return oQuote;
         }
@@ -405,6 +406,8 @@ namespace ParadigmPlus.Tests
             Assert.Equal(new[] { "Picture window", "Casement" }, oCopied.LineItemMasters.Select(l => l.Description));
             Assert.Empty(oCopied.LineItemMasters.Select(l => l.LineItemMasterID).Intersect(oQuote.LineItemMasters.Select(l => l.LineItemMasterID)));
             Assert.Equal("Windows", LoadLocal(oQuote.QuotationID).QuotationName);
+            // The header's fields (QuoteHeaderData/QuoteHeader, each its Value) go with the copy.
+            Assert.Contains("<RouteCode Name=\"RouteCode\" Value=\"R7\" />", oCopied.QuoteHeader.QuoteHeaderXML);
             // The copy is opened on screen.
             Assert.Equal("Lake house - Windows, second floor (opened)", ((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).SelectedTab.Text);
         }

@@ -236,6 +236,13 @@ namespace ParadigmPlus.Tests
             return quote.QuotationName != "Refused";
         }
 
+        /// <summary>The copy takes its source's header (the clone made through the quote's serialization has none).</summary>
+        public override DuringCopyQuoteBeforeUpdateResults DuringCopyQuoteBeforeUpdateWithOutput(DuringCopyQuoteBeforeUpdateParameters Param)
+        {
+            Param.Quote.QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = Param.OriginalQuote.QuoteHeader?.QuoteHeaderXML };
+            return base.DuringCopyQuoteBeforeUpdateWithOutput(Param);
+        }
+
         public override BeforeCreateAlternateResults BeforeCreateAlternate(BeforeCreateAlternateParameters parameters)
         {
             return new BeforeCreateAlternateResults { IsSuccess = parameters.Quote.QuotationName != "Refused" };
