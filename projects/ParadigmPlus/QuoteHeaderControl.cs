@@ -65,7 +65,8 @@ namespace WeltaRia.ClientApplication
     public class QuoteBusinessLogic
     {
         /// <summary>
-        /// Header control 1 shows the quote (made anew for another quote); control 2, a customer's
+        /// Header control 1 shows the quote's header as it is now (the programming points may have
+        /// changed it; made anew for another quote); control 2, a customer's
         /// own header control, is handed in by no part, so it stays as it is. The other arguments
         /// are not read.
         /// </summary>
@@ -76,8 +77,8 @@ namespace WeltaRia.ClientApplication
             {
                 control1?.Dispose();
                 control1 = new QuoteHeaderControl();
-                control1.UpdateQuoteHeader(quote, 0);
             }
+            control1.UpdateQuoteHeader(quote, 0);
         }
     }
 }

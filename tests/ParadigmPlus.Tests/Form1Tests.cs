@@ -406,8 +406,8 @@ namespace ParadigmPlus.Tests
             Assert.Equal(new[] { "Picture window", "Casement" }, oCopied.LineItemMasters.Select(l => l.Description));
             Assert.Empty(oCopied.LineItemMasters.Select(l => l.LineItemMasterID).Intersect(oQuote.LineItemMasters.Select(l => l.LineItemMasterID)));
             Assert.Equal("Windows", LoadLocal(oQuote.QuotationID).QuotationName);
-            // The header's fields (QuoteHeaderData/QuoteHeader, each its Value) go with the copy.
-            Assert.Contains("<RouteCode Name=\"RouteCode\" Value=\"R7\" />", oCopied.QuoteHeader.QuoteHeaderXML);
+            // The header's fields (QuoteHeaderData/QuoteHeader, each its Value) go with the copy, as the programming points reset them.
+            Assert.Contains("<RouteCode Name=\"RouteCode\" Value=\"\" />", oCopied.QuoteHeader.QuoteHeaderXML);
             // The copy is opened on screen.
             Assert.Equal("Lake house - Windows, second floor (opened)", ((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).SelectedTab.Text);
         }

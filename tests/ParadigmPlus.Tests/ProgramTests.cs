@@ -243,6 +243,14 @@ namespace ParadigmPlus.Tests
             return base.DuringCopyQuoteBeforeUpdateWithOutput(Param);
         }
 
+        /// <summary>Before a copy's lines are updated its route code is reset, and the header is asked to be rebuilt (as 044's reset does).</summary>
+        public override bool BeforeQuoteUpdatePK(BeforeAndAfterQuoteUpdatePKInfo param)
+        {
+            param.Quote.QuoteHeader.QuoteHeaderXML = param.Quote.QuoteHeader.QuoteHeaderXML?.Replace("Value=\"R7\"", "Value=\"\"");
+            param.UpdateQuoteHeader = true;
+            return true;
+        }
+
         public override BeforeCreateAlternateResults BeforeCreateAlternate(BeforeCreateAlternateParameters parameters)
         {
             return new BeforeCreateAlternateResults { IsSuccess = parameters.Quote.QuotationName != "Refused" };
