@@ -11,8 +11,9 @@ namespace WeltaRia.ClientApplication
     /// <summary>
     /// The standard quote header control (in no part; written from 071's copy, which builds it in
     /// the background for a quote): the quote header's fields (QuoteHeaderData/QuoteHeader's elements
-    /// and their Value, as the programming points read them) as name/value pairs, written back by
-    /// AcquireDirtyData. No part says which fields a copy or a PK update resets, nor where the client's discount is kept (-1: none).
+    /// that carry a Value, as the programming points read them) as name/value pairs, written back by
+    /// AcquireDirtyData. No part says which fields a copy or a PK update resets, nor where the
+    /// client's discount is kept (-1: none).
     /// </summary>
     public class QuoteHeaderControl : UserControl
     {
@@ -35,7 +36,7 @@ namespace WeltaRia.ClientApplication
                 return;
             XmlDocument header = new XmlDocument { XmlResolver = null };
             header.LoadXml(quote.QuoteHeader.QuoteHeaderXML);
-            foreach (XmlElement field in header.DocumentElement.SelectNodes("QuoteHeaderData/QuoteHeader/*"))
+            foreach (XmlElement field in header.DocumentElement.SelectNodes("QuoteHeaderData/QuoteHeader/*[@Value]"))
                 ConfiguratorValues.Add(new clsNameValue(field.Name, field.GetAttribute("Value")));
         }
 

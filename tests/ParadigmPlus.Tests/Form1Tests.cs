@@ -372,7 +372,7 @@ namespace ParadigmPlus.Tests
             clsQuotation oQuote = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuotationName = sName, Status = QuoteStatus.Open };
             oQuote.AddLineItemMaster(new clsLineItemMaster(1) { Description = "Picture window", Quantity = 2 });
             oQuote.AddLineItemMaster(new clsLineItemMaster(2) { Description = "Casement", Quantity = 1 });
-            oQuote.QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><RouteCode Name=\"RouteCode\" Value=\"R7\" /></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>" };
+            oQuote.QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><RouteCode Name=\"RouteCode\" Value=\"R7\" /><customcontrol><CustomQuoteHeader><ServiceTeam>North</ServiceTeam></CustomQuoteHeader></customcontrol></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>" };
             Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oQuote, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
             return oQuote;
         }
@@ -407,7 +407,7 @@ namespace ParadigmPlus.Tests
             Assert.Empty(oCopied.LineItemMasters.Select(l => l.LineItemMasterID).Intersect(oQuote.LineItemMasters.Select(l => l.LineItemMasterID)));
             Assert.Equal("Windows", LoadLocal(oQuote.QuotationID).QuotationName);
             // The header's fields (QuoteHeaderData/QuoteHeader, each its Value) go with the copy, as the programming points reset them.
-            Assert.Contains("<RouteCode Name=\"RouteCode\" Value=\"\" />", oCopied.QuoteHeader.QuoteHeaderXML);
+            Assert.Contains("<RouteCode Name=\"RouteCode\" Value=\"\" /><customcontrol><CustomQuoteHeader><ServiceTeam>North</ServiceTeam>", oCopied.QuoteHeader.QuoteHeaderXML);
             // The copy is opened on screen.
             Assert.Equal("Lake house - Windows, second floor (opened)", ((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).SelectedTab.Text);
         }
