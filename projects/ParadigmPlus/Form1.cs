@@ -149,13 +149,19 @@ namespace WeltaRia.ClientApplication
 
         /// <summary>
         /// A vendor's system asks for a quote action through the remoting host: a quote it gets by
-        /// ID is loaded without the UI and handed back closed. The other actions' handlers (copy,
-        /// reopen, proposal, won/lost...) are in no part.
+        /// ID is loaded without the UI and handed back closed; a copy runs 071's copy on the window's
+        /// thread, which hands the copy back (the host's QuoteClosed) and ends the vendor's function.
+        /// The other actions' handlers (reopen, proposal, won/lost...) are in no part.
         /// </summary>
         private bool VendorHost_QuoteAction(QuoteInputData qid, QuoteActions action, bool SuppressUI)
         {
             if (action == QuoteActions.NormalGetByID)
                 return LoadQuoteNoUI(qid.QuoteID);
+            if (action == QuoteActions.Copy)
+            {
+                AppObject.RunningRemoteVendorFunction = true;
+                return (bool)Invoke(new Func<bool>(() => OnCopyQuote(qid.QuoteID, null, true, string.Empty) != Guid.Empty));
+            }
             return false;
         }
 

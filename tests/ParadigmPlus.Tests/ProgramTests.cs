@@ -154,6 +154,16 @@ namespace ParadigmPlus.Tests
                 Assert.Contains("Lake house", oListener.OutputData);
                 oVendor.QuoteClosed -= oListener.Closed;
                 File.Delete(Path.Combine(ProgramFolder, oQuote.QuotationID.ToString()));
+                // Asked to copy it, Form1 copies it (named in the new-quote form) and hands the copy back.
+                oVendor.QuoteClosed += oListener.Closed;
+                oListener.OutputData = null;
+                System.Threading.Tasks.Task<bool> oCopy = System.Threading.Tasks.Task.Run(() => oVendor.RunFunction("<QuoteInputData Action=\"CopyQuote\" QuoteID=\"" + oQuote.QuotationID + "\" />", out string sCopyOutput));
+                MessageBoxCloser.Answer(() => { while (!oCopy.IsCompleted) Application.DoEvents(); }, oDialog => oDialog is FormNewQuote ? DialogResult.OK : DialogResult.None);
+                Assert.True(oCopy.Result);
+                Assert.Contains("Lake house", oListener.OutputData);
+                Assert.DoesNotContain(oQuote.QuotationID.ToString(), oListener.OutputData);
+                Assert.False(oAppObject.RunningRemoteVendorFunction);
+                oVendor.QuoteClosed -= oListener.Closed;
 
                 oAppObject.NetworkIsAvailable = false;
                 Assert.False(oVendor.RunFunction("<QuoteInputData Action=\"GetQuoteByID\" QuoteID=\"" + Guid.NewGuid() + "\" />", out sOutput));
