@@ -107,7 +107,7 @@ namespace WeltaRia.ClientApplication
                 oProject.Remove();
         }
 
-        /// <summary>Shows the quote's child quotes (alternates, templates) under it; deleted ones are left out.</summary>
+        /// <summary>Shows the quote's child quotes (alternates, templates) under it, each with its own; deleted ones are left out.</summary>
         public void ForceLoadChildren(Guid QuoteID)
         {
             TreeNode oNode = FindQuoteNode(Nodes, QuoteID);
@@ -115,10 +115,20 @@ namespace WeltaRia.ClientApplication
             if (oNode == null || oInfo == null)
                 return;
             oNode.Nodes.Clear();
-            foreach (QuoteLimitedInfo oChild in oInfo.Children)
-                if (oChild.Status != TormeVex.Quotation.QuoteStatus.eDeleted)
-                    oNode.Nodes.Add(new TreeNode(oChild.QuoteName) { Tag = oChild.QuoteID });
+            AddChildren(oNode, oInfo);
             oNode.Expand();
+        }
+
+        private static void AddChildren(TreeNode oNode, QuoteLimitedInfo oInfo)
+        {
+            foreach (QuoteLimitedInfo oChild in oInfo.Children)
+            {
+                if (oChild.Status == TormeVex.Quotation.QuoteStatus.eDeleted)
+                    continue;
+                TreeNode oChildNode = new TreeNode(oChild.QuoteName) { Tag = oChild.QuoteID };
+                oNode.Nodes.Add(oChildNode);
+                AddChildren(oChildNode, oChild);
+            }
         }
 
         private void ProjectControl_AfterLabelEdit(object sender, NodeLabelEditEventArgs e)

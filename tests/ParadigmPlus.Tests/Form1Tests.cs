@@ -260,6 +260,10 @@ namespace ParadigmPlus.Tests
             clsQuotation oAlternate = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuotationName = "Windows, vinyl", Status = QuoteStatus.Open };
             oAlternate.ParentQuotes.Add(new QuoteRelationShip { ParentID = oQuote.QuotationID, ChildID = oAlternate.QuotationID, ChildType = ChildQuoteTypes.OPTION_QUOTE });
             Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oAlternate, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
+            // An alternate of the alternate shows under it.
+            clsQuotation oSecond = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuotationName = "Windows, vinyl, white", Status = QuoteStatus.Open };
+            oSecond.ParentQuotes.Add(new QuoteRelationShip { ParentID = oAlternate.QuotationID, ChildID = oSecond.QuotationID, ChildType = ChildQuoteTypes.OPTION_QUOTE });
+            Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oSecond, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
             clsQuotation oDeleted = SaveQuoteWithLines("Doors");
             m_oAppObject.LocalDataAccess.DeleteQuote(oDeleted.QuotationID);
 
@@ -269,6 +273,7 @@ namespace ParadigmPlus.Tests
                 TreeNode oNode = ((ProjectControl)oForm.Controls["projectControl1"]).Nodes.Cast<TreeNode>().Single().Nodes.Cast<TreeNode>().Single();
                 Assert.Equal(oQuote.QuotationID, oNode.Tag);
                 Assert.Equal(oAlternate.QuotationID, oNode.Nodes.Cast<TreeNode>().Single().Tag);
+                Assert.Equal(oSecond.QuotationID, oNode.Nodes[0].Nodes.Cast<TreeNode>().Single().Tag);
             }
         }
 
