@@ -119,12 +119,14 @@ namespace WeltaRia.ClientApplication
             oNode.Expand();
         }
 
-        private static void AddChildren(TreeNode oNode, QuoteLimitedInfo oInfo)
+        /// <summary>A child quote shown before it became one (071's copy of a template) moves under its parent.</summary>
+        private void AddChildren(TreeNode oNode, QuoteLimitedInfo oInfo)
         {
             foreach (QuoteLimitedInfo oChild in oInfo.Children)
             {
                 if (oChild.Status == TormeVex.Quotation.QuoteStatus.eDeleted)
                     continue;
+                FindQuoteNode(Nodes, oChild.QuoteID)?.Remove();
                 TreeNode oChildNode = new TreeNode(oChild.QuoteName) { Tag = oChild.QuoteID };
                 oNode.Nodes.Add(oChildNode);
                 AddChildren(oChildNode, oChild);

@@ -71,6 +71,10 @@ namespace ParadigmPlus.Tests
                 Assert.Equal(ChildQuoteTypes.Template, oCopiedTemplate.ChildType);
                 Assert.Equal("Contract copy", LoadLocal(oCopiedTemplate.ChildID).QuotationName);
                 Assert.Equal(oTemplate.QuotationID, LoadLocal(oQuote.QuotationID).ChildQuotes.Single().ChildID);
+                // The tree shows the copied template under the copy only.
+                TreeNode oProject = ((ProjectControl)oForm.Controls["projectControl1"]).Nodes["Lake house"];
+                Assert.DoesNotContain(oProject.Nodes.Cast<TreeNode>(), n => n.Text == "Contract copy");
+                Assert.Equal("Contract copy", oProject.Nodes.Cast<TreeNode>().Single(n => (Guid)n.Tag == gCopy).Nodes.Cast<TreeNode>().Single().Text);
 
                 // No: the copy is made without its template.
                 seen = MessageBoxCloser.Answer(() => gCopy = oForm.OnCopyQuote(oQuote.QuotationID), oDialog => oDialog is FormNewQuote ? DialogResult.OK
