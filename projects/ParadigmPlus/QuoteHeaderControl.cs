@@ -10,9 +10,10 @@ namespace WeltaRia.ClientApplication
 {
     /// <summary>
     /// The standard quote header control (in no part; written from 071's copy, which builds it in
-    /// the background for a quote): the quote header's fields (the elements of its header XML) as
-    /// name/value pairs, written back by AcquireDirtyData. No part says which fields a copy or a
-    /// PK update resets, nor where the client's discount is kept (-1: none).
+    /// the background for a quote): the quote header's fields (QuoteHeaderData/QuoteHeader's elements
+    /// that carry a Value, as the programming points read them) as name/value pairs, written back by
+    /// AcquireDirtyData. No part says which fields a copy or a PK update resets, nor where the
+    /// client's discount is kept (-1: none).
     /// </summary>
     public class QuoteHeaderControl : UserControl
     {
@@ -35,8 +36,8 @@ namespace WeltaRia.ClientApplication
                 return;
             XmlDocument header = new XmlDocument { XmlResolver = null };
             header.LoadXml(quote.QuoteHeader.QuoteHeaderXML);
-            foreach (XmlElement field in header.DocumentElement.SelectNodes("*"))
-                ConfiguratorValues.Add(new clsNameValue(field.Name, field.InnerText));
+            foreach (XmlElement field in header.DocumentElement.SelectNodes("QuoteHeaderData/QuoteHeader/*[@Value]"))
+                ConfiguratorValues.Add(new clsNameValue(field.Name, field.GetAttribute("Value")));
         }
 
         public void UpdateQuoteForCopy()
@@ -52,12 +53,11 @@ namespace WeltaRia.ClientApplication
         {
             if (ConfiguratorValues.Count == 0)
                 return;
-            if (Quote.QuoteHeader == null)
-                Quote.QuoteHeader = new clsQuoteHeader();
             XmlDocument header = new XmlDocument { XmlResolver = null };
-            header.LoadXml(string.IsNullOrEmpty(Quote.QuoteHeader.QuoteHeaderXML) ? "<QuoteHeader />" : Quote.QuoteHeader.QuoteHeaderXML);
+            header.LoadXml(Quote.QuoteHeader.QuoteHeaderXML);
+            XmlElement fields = (XmlElement)header.DocumentElement.SelectSingleNode("QuoteHeaderData/QuoteHeader");
             foreach (clsNameValue field in ConfiguratorValues)
-                (header.DocumentElement[field.Name] ?? (XmlElement)header.DocumentElement.AppendChild(header.CreateElement(field.Name))).InnerText = field.Value;
+                (fields[field.Name] ?? (XmlElement)fields.AppendChild(header.CreateElement(field.Name))).SetAttribute("Value", field.Value);
             Quote.QuoteHeader.QuoteHeaderXML = header.DocumentElement.OuterXml;
         }
     }
@@ -66,7 +66,8 @@ namespace WeltaRia.ClientApplication
     public class QuoteBusinessLogic
     {
         /// <summary>
-        /// Header control 1 shows the quote (made anew for another quote); control 2, a customer's
+        /// Header control 1 shows the quote's header as it is now (the programming points may have
+        /// changed it; made anew for another quote); control 2, a customer's
         /// own header control, is handed in by no part, so it stays as it is. The other arguments
         /// are not read.
         /// </summary>
@@ -77,8 +78,8 @@ namespace WeltaRia.ClientApplication
             {
                 control1?.Dispose();
                 control1 = new QuoteHeaderControl();
-                control1.UpdateQuoteHeader(quote, 0);
             }
+            control1.UpdateQuoteHeader(quote, 0);
         }
     }
 }

@@ -260,6 +260,10 @@ namespace ParadigmPlus.Tests
             clsQuotation oAlternate = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuotationName = "Windows, vinyl", Status = QuoteStatus.Open };
             oAlternate.ParentQuotes.Add(new QuoteRelationShip { ParentID = oQuote.QuotationID, ChildID = oAlternate.QuotationID, ChildType = ChildQuoteTypes.OPTION_QUOTE });
             Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oAlternate, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
+            // An alternate of the alternate shows under it.
+            clsQuotation oSecond = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuotationName = "Windows, vinyl, white", Status = QuoteStatus.Open };
+            oSecond.ParentQuotes.Add(new QuoteRelationShip { ParentID = oAlternate.QuotationID, ChildID = oSecond.QuotationID, ChildType = ChildQuoteTypes.OPTION_QUOTE });
+            Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oSecond, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
             clsQuotation oDeleted = SaveQuoteWithLines("Doors");
             m_oAppObject.LocalDataAccess.DeleteQuote(oDeleted.QuotationID);
 
@@ -269,6 +273,7 @@ namespace ParadigmPlus.Tests
                 TreeNode oNode = ((ProjectControl)oForm.Controls["projectControl1"]).Nodes.Cast<TreeNode>().Single().Nodes.Cast<TreeNode>().Single();
                 Assert.Equal(oQuote.QuotationID, oNode.Tag);
                 Assert.Equal(oAlternate.QuotationID, oNode.Nodes.Cast<TreeNode>().Single().Tag);
+                Assert.Equal(oSecond.QuotationID, oNode.Nodes[0].Nodes.Cast<TreeNode>().Single().Tag);
             }
         }
 
@@ -372,6 +377,7 @@ namespace ParadigmPlus.Tests
             clsQuotation oQuote = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuotationName = sName, Status = QuoteStatus.Open };
             oQuote.AddLineItemMaster(new clsLineItemMaster(1) { Description = "Picture window", Quantity = 2 });
             oQuote.AddLineItemMaster(new clsLineItemMaster(2) { Description = "Casement", Quantity = 1 });
+            oQuote.QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><RouteCode Name=\"RouteCode\" Value=\"R7\" /><customcontrol><CustomQuoteHeader><ServiceTeam>North</ServiceTeam></CustomQuoteHeader></customcontrol></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>" };
             Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oQuote, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
             return oQuote;
         }
@@ -405,6 +411,8 @@ namespace ParadigmPlus.Tests
             Assert.Equal(new[] { "Picture window", "Casement" }, oCopied.LineItemMasters.Select(l => l.Description));
             Assert.Empty(oCopied.LineItemMasters.Select(l => l.LineItemMasterID).Intersect(oQuote.LineItemMasters.Select(l => l.LineItemMasterID)));
             Assert.Equal("Windows", LoadLocal(oQuote.QuotationID).QuotationName);
+            // The header's fields (QuoteHeaderData/QuoteHeader, each its Value) go with the copy, as the programming points reset them.
+            Assert.Contains("<RouteCode Name=\"RouteCode\" Value=\"\" /><customcontrol><CustomQuoteHeader><ServiceTeam>North</ServiceTeam>", oCopied.QuoteHeader.QuoteHeaderXML);
             // The copy is opened on screen.
             Assert.Equal("Lake house - Windows, second floor (opened)", ((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).SelectedTab.Text);
         }

@@ -154,6 +154,16 @@ namespace ParadigmPlus.Tests
                 Assert.Contains("Lake house", oListener.OutputData);
                 oVendor.QuoteClosed -= oListener.Closed;
                 File.Delete(Path.Combine(ProgramFolder, oQuote.QuotationID.ToString()));
+                // Asked to copy it, Form1 copies it (named in the new-quote form) and hands the copy back.
+                oVendor.QuoteClosed += oListener.Closed;
+                oListener.OutputData = null;
+                System.Threading.Tasks.Task<bool> oCopy = System.Threading.Tasks.Task.Run(() => oVendor.RunFunction("<QuoteInputData Action=\"CopyQuote\" QuoteID=\"" + oQuote.QuotationID + "\" />", out string sCopyOutput));
+                MessageBoxCloser.Answer(() => { while (!oCopy.IsCompleted) Application.DoEvents(); }, oDialog => oDialog is FormNewQuote ? DialogResult.OK : DialogResult.None);
+                Assert.True(oCopy.Result);
+                Assert.Contains("Lake house", oListener.OutputData);
+                Assert.DoesNotContain(oQuote.QuotationID.ToString(), oListener.OutputData);
+                Assert.False(oAppObject.RunningRemoteVendorFunction);
+                oVendor.QuoteClosed -= oListener.Closed;
 
                 oAppObject.NetworkIsAvailable = false;
                 Assert.False(oVendor.RunFunction("<QuoteInputData Action=\"GetQuoteByID\" QuoteID=\"" + Guid.NewGuid() + "\" />", out sOutput));
@@ -234,6 +244,21 @@ namespace ParadigmPlus.Tests
         public override bool BeforeQuoteCopy(clsQuotation quote, clsApplicationObject appObject)
         {
             return quote.QuotationName != "Refused";
+        }
+
+        /// <summary>The copy takes its source's header (the clone made through the quote's serialization has none).</summary>
+        public override DuringCopyQuoteBeforeUpdateResults DuringCopyQuoteBeforeUpdateWithOutput(DuringCopyQuoteBeforeUpdateParameters Param)
+        {
+            Param.Quote.QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = Param.OriginalQuote.QuoteHeader?.QuoteHeaderXML };
+            return base.DuringCopyQuoteBeforeUpdateWithOutput(Param);
+        }
+
+        /// <summary>Before a copy's lines are updated its route code is reset, and the header is asked to be rebuilt (as 044's reset does).</summary>
+        public override bool BeforeQuoteUpdatePK(BeforeAndAfterQuoteUpdatePKInfo param)
+        {
+            param.Quote.QuoteHeader.QuoteHeaderXML = param.Quote.QuoteHeader.QuoteHeaderXML?.Replace("Value=\"R7\"", "Value=\"\"");
+            param.UpdateQuoteHeader = true;
+            return true;
         }
 
         public override BeforeCreateAlternateResults BeforeCreateAlternate(BeforeCreateAlternateParameters parameters)
