@@ -21,8 +21,10 @@ namespace TrackPointMaintenance
             "ItemLocations", "VendorPartLocations", "UnitsOfMeasure", "ItemMasterStandardCosting" };
 
         /// <summary>The parts database's tables, loaded under the name ParadigmPlusParts_(table).</summary>
-        public static readonly string[] PartTables = { "Brands", "PKBrandsToBrands", "Catalogs", "Products", "StylesShapes",
-            "DiscountCodes", "Discounts", "Parts" };
+        public static readonly string[] PartTables = { "Brands", "PKBrandsToBrands", "Catalogs", "Products", "StylesShapes", "Parts" };
+
+        /// <summary>The parts database's discount tables, which the parts tab reads under their own name.</summary>
+        public static readonly string[] PartDiscountTables = { "DiscountCodes", "Discounts" };
 
         private readonly bool m_bHasParadigmPlusPartsAccess;
 
@@ -52,6 +54,8 @@ namespace TrackPointMaintenance
                     connection.Open();
                     foreach (string table in PartTables)
                         Fill(ds, connection, table, "ParadigmPlusParts_" + table);
+                    foreach (string table in PartDiscountTables)
+                        Fill(ds, connection, table, table);
                 }
             }
             AddRelations(ds);

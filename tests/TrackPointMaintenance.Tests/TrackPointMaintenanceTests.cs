@@ -172,6 +172,31 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void ThePartsTabOffersTheDiscountCodesAndDiscountsOfThePartsDatabaseAsTheDataAccessLoadsThem()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables["ItemMasters"].Columns.Add("IsDeleted", typeof(bool));
+            foreach (string table in TrackPointMaintenanceDataAccess.PartTables)
+                if (!ds.Tables.Contains("ParadigmPlusParts_" + table))
+                    ds.Tables.Add("ParadigmPlusParts_" + table);
+            foreach (string table in TrackPointMaintenanceDataAccess.PartDiscountTables)
+                ds.Tables.Add(table);
+            ds.Tables["DiscountCodes"].Columns.Add("Name");
+            ds.Tables["DiscountCodes"].Rows.Add("DC-10");
+            ds.Tables["Discounts"].Columns.Add("DiscountName");
+            ds.Tables["Discounts"].Columns.Add("DisplayName");
+            ds.Tables["Discounts"].Rows.Add("D10", "Ten percent");
+            using (ParadigmPlusPartsControl control = new ParadigmPlusPartsControl())
+            {
+                control.Initialize(ds, new BindingSource(), null, false);
+                DataGridView grid = (DataGridView)control.Controls.Find("dgvParadigmPlusParts", true).Single();
+
+                Assert.Equal(1, ((BindingSource)((DataGridViewComboBoxColumn)grid.Columns["cboDiscountCodeName"]).DataSource).Count);
+                Assert.Equal(1, ((BindingSource)((DataGridViewComboBoxColumn)grid.Columns["chDiscountName"]).DataSource).Count);
+            }
+        }
+
+        [Fact]
         public void ASavedChangeListReadsBackWithEachItemsChanges()
         {
             InventoryChangeList changes = new InventoryChangeList();
