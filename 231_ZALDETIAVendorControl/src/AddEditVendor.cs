@@ -13,9 +13,26 @@ namespace ZALDETIA.VendorControl
         public AddEditVendor()
         {
             InitializeComponent();
+            WireTextBoxes(this);
 
             m_bIsLoading = false;
             m_bIsDirtyInput = false;
+        }
+
+        /// <summary>Each text box of the control reports its edits through the OnTextBox handlers below.</summary>
+        private void WireTextBoxes(Control parent)
+        {
+            foreach (Control control in parent.Controls)
+            {
+                TextBox box = control as TextBox;
+                if (box != null)
+                {
+                    box.TextChanged += OnTextBoxTextChanged;
+                    box.KeyPress += OnTextBoxKeyPress;
+                    box.KeyDown += OnTextBoxKeyDown;
+                }
+                WireTextBoxes(control);
+            }
         }
 
         public event SaveVendorHandler SaveControl;

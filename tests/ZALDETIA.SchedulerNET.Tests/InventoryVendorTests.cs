@@ -206,6 +206,19 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Contains("Bolt Co", tree.Nodes[0].Nodes.Cast<TreeNode>().Select(n => n.Text));
         }
 
+        [Fact]
+        public void ClosingANewVendorWithATypedNameAsksToSaveIt()
+        {
+            ((MenuItem)typeof(ZALDETIA.BaseControls.BaseControl).GetField("miNew", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(m_oVendors)).PerformClick();
+            AddEditVendor editor = (AddEditVendor)m_oVendors.SelectedTabPageControl();
+            Find<TextBox>(editor, "txtName").Text = "Bolt Co";
+
+            List<string> asked = MessageBoxCloser.Answer(() => Click(editor, "tsbtnClose"), dialog => DialogResult.No);
+
+            Assert.Equal(new[] { "Do you want to save the changes you have made?" }, asked);
+            Assert.Empty(m_oData.Writes);
+        }
+
         /// <summary>Runs Act, filling the vendor part dialog it opens with Fill and pressing OK; returns whether the dialog closed with OK.</summary>
         private static bool WithPartDialog(Action Act, Action<AddEditVendorPart> Fill)
         {
