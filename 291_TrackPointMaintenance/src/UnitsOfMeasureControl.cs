@@ -886,6 +886,7 @@ namespace TrackPointMaintenance
             this.tsbtnCopyUnitOfMeasure.Name = "tsbtnCopyUnitOfMeasure";
             this.tsbtnCopyUnitOfMeasure.Size = new System.Drawing.Size(55, 22);
             this.tsbtnCopyUnitOfMeasure.Text = "Copy";
+            this.tsbtnCopyUnitOfMeasure.Click += new System.EventHandler(this.tsbtnCopyUnitOfMeasure_Click);
             // 
             // tsbtnPasteUnitOfMeasure
             // 
@@ -894,6 +895,7 @@ namespace TrackPointMaintenance
             this.tsbtnPasteUnitOfMeasure.Name = "tsbtnPasteUnitOfMeasure";
             this.tsbtnPasteUnitOfMeasure.Size = new System.Drawing.Size(55, 22);
             this.tsbtnPasteUnitOfMeasure.Text = "Paste";
+            this.tsbtnPasteUnitOfMeasure.Click += new System.EventHandler(this.tsbtnPasteUnitOfMeasure_Click);
             // 
             // toolStripSeparator2
             // 

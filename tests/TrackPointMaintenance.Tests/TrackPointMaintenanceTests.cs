@@ -197,6 +197,31 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void TheUnitsTabsCopyButtonPutsTheSelectedCellsOnTheClipboard()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables["ItemMasters"].Columns.Add("IsDeleted", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Columns.Add("Status", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Rows.Add(1, "EA", true, false, true);
+            using (Form form = new Form())
+            using (UnitsOfMeasureControl units = new UnitsOfMeasureControl { Dock = DockStyle.Fill })
+            {
+                form.Controls.Add(units);
+                units.Initialize(ds, null, null, false);
+                form.Show();
+                DataGridView grid = (DataGridView)units.Controls.Find("dgvUnitsOfMeasure", true).Single();
+                grid.ClearSelection();
+                grid.Rows[0].Cells["chUnitName"].Selected = true;
+                Clipboard.SetText("before");
+
+                ((ToolStrip)units.Controls.Find("tsUnits", true).Single()).Items["tsbtnCopyUnitOfMeasure"].PerformClick();
+
+                // The grid's copy (Mono leaves its text empty): its comma-separated form, no longer the text set before.
+                Assert.Contains("Csv", Clipboard.GetDataObject().GetFormats());
+            }
+        }
+
+        [Fact]
         public void ASavedChangeListReadsBackWithEachItemsChanges()
         {
             InventoryChangeList changes = new InventoryChangeList();
