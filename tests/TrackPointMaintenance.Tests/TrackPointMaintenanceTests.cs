@@ -172,6 +172,56 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void ThePartsTabOffersTheDiscountCodesAndDiscountsOfThePartsDatabaseAsTheDataAccessLoadsThem()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables["ItemMasters"].Columns.Add("IsDeleted", typeof(bool));
+            foreach (string table in TrackPointMaintenanceDataAccess.PartTables)
+                if (!ds.Tables.Contains("ParadigmPlusParts_" + table))
+                    ds.Tables.Add("ParadigmPlusParts_" + table);
+            foreach (string table in TrackPointMaintenanceDataAccess.PartDiscountTables)
+                ds.Tables.Add(table);
+            ds.Tables["DiscountCodes"].Columns.Add("Name");
+            ds.Tables["DiscountCodes"].Rows.Add("DC-10");
+            ds.Tables["Discounts"].Columns.Add("DiscountName");
+            ds.Tables["Discounts"].Columns.Add("DisplayName");
+            ds.Tables["Discounts"].Rows.Add("D10", "Ten percent");
+            using (ParadigmPlusPartsControl control = new ParadigmPlusPartsControl())
+            {
+                control.Initialize(ds, new BindingSource(), null, false);
+                DataGridView grid = (DataGridView)control.Controls.Find("dgvParadigmPlusParts", true).Single();
+
+                Assert.Equal(1, ((BindingSource)((DataGridViewComboBoxColumn)grid.Columns["cboDiscountCodeName"]).DataSource).Count);
+                Assert.Equal(1, ((BindingSource)((DataGridViewComboBoxColumn)grid.Columns["chDiscountName"]).DataSource).Count);
+            }
+        }
+
+        [Fact]
+        public void TheUnitsTabsCopyButtonPutsTheSelectedCellsOnTheClipboard()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables["ItemMasters"].Columns.Add("IsDeleted", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Columns.Add("Status", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Rows.Add(1, "EA", true, false, true);
+            using (Form form = new Form())
+            using (UnitsOfMeasureControl units = new UnitsOfMeasureControl { Dock = DockStyle.Fill })
+            {
+                form.Controls.Add(units);
+                units.Initialize(ds, null, null, false);
+                form.Show();
+                DataGridView grid = (DataGridView)units.Controls.Find("dgvUnitsOfMeasure", true).Single();
+                grid.ClearSelection();
+                grid.Rows[0].Cells["chUnitName"].Selected = true;
+                Clipboard.SetText("before");
+
+                ((ToolStrip)units.Controls.Find("tsUnits", true).Single()).Items["tsbtnCopyUnitOfMeasure"].PerformClick();
+
+                // The grid's copy (Mono leaves its text empty): its comma-separated form, no longer the text set before.
+                Assert.Contains("Csv", Clipboard.GetDataObject().GetFormats());
+            }
+        }
+
+        [Fact]
         public void ASavedChangeListReadsBackWithEachItemsChanges()
         {
             InventoryChangeList changes = new InventoryChangeList();
