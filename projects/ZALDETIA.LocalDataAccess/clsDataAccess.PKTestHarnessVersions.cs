@@ -8,7 +8,8 @@ namespace ZALDETIA.LocalDataAccess
     {
         /// <summary>
         /// The configurator's installed versions as the test harness lists them: PKVersion, Version (the version's number,
-        /// -1 where the store's Versions table keeps none), VersionID, WorkingPath and PKType (null where it keeps none).
+        /// -1 where the store's Versions table keeps none), VersionID, WorkingPath, PKType and CompiledPKDLLType (null where it keeps none;
+        /// the autoloader writes both, as GetVersionInfo reads the latter).
         /// The local store holds released versions only, so the three flags change nothing, as in GetAllConfigurators.
         /// </summary>
         public DataSet GetConfiguratorVersions(Guid ConfiguratorID, bool IncludeTestPK, bool IncludeOtherVendors, bool flag3)
@@ -19,6 +20,7 @@ namespace ZALDETIA.LocalDataAccess
             table.Columns.Add("VersionID", typeof(Guid));
             table.Columns.Add("WorkingPath", typeof(string));
             table.Columns.Add("PKType", typeof(int));
+            table.Columns.Add("CompiledPKDLLType", typeof(int));
             lock (m_oLockObject)
             {
                 using (DbConnection connection = GetDBConnection())
@@ -35,6 +37,8 @@ namespace ZALDETIA.LocalDataAccess
                         row["Version"] = version == null ? -1 : Convert.ToInt32(version);
                         object pkType = Column(reader, "PKType");
                         row["PKType"] = pkType == null ? (object)DBNull.Value : Convert.ToInt32(pkType);
+                        object compiled = Column(reader, "CompiledPKDLLType");
+                        row["CompiledPKDLLType"] = compiled == null ? (object)DBNull.Value : Convert.ToInt32(compiled);
                         table.Rows.Add(row);
                     }
                 }

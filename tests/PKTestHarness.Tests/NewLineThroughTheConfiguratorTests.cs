@@ -71,6 +71,23 @@ namespace PKTestHarness.Tests
         }
 
         [Fact]
+        public void TheLocalVersionIsListedWithTheCompiledPKTypeTheAutoloaderKeeps()
+        {
+            MakeClientFolderOverABrand();
+            PKToolsConfig config;
+            clsApplicationObject appObject;
+            Assert.True(PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKTestHarness, null, "", "", "", "", "", out config, out appObject));
+            using (FormNewTestHarness form = new FormNewTestHarness(config, appObject, null, default(ZALDETIA.PKTesting.TestHarnessExecutionMode), null))
+            {
+                form.Show();
+                // After the test version, version 101, whose PK the configurator loads as VB.NET (not as the refused VSA).
+                var version = (ConfiguratorStructPP)((ComboBox)form.Controls.Find("comboBoxPKVersion", true)[0]).Items[1];
+                Assert.Equal(101, version.PKVersion);
+                Assert.Equal((int)CompiledPKDLLTypes.VBNET, version.CompiledPKDLLType);
+            }
+        }
+
+        [Fact]
         public void MyBuildOverTheTestVersionSaysItsLocalTestDatabaseIsMissing()
         {
             MakeClientFolderOverABrand();
