@@ -106,7 +106,7 @@ namespace TormeVex.Quotation
 
         /// <summary>
         /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields as attributes (its drawing's primes in base64), a
-        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its prices and drawing
+        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its prices, drawing and BOM
         /// too, its sub-lines nested) and nested sub-lines.
         /// </summary>
         public string GetSerialization()
@@ -170,6 +170,10 @@ namespace TormeVex.Quotation
                 element.SetAttribute(name, value is bool ? XmlConvert.ToString((bool)value) : XmlConvert.ToString((double)value));
             }
             WriteDrawing(element, item.SerializedDrawingPrimes);
+            if (!string.IsNullOrEmpty(item.BOMXML))
+            {
+                element.SetAttribute("BOMXML", item.BOMXML);
+            }
             if (item.POLineItem != null)
             {
                 element.SetAttribute("BookDate", XmlConvert.ToString(item.POLineItem.BookDate, XmlDateTimeSerializationMode.RoundtripKind));
@@ -265,6 +269,10 @@ namespace TormeVex.Quotation
                 price.SetValue(item, price.PropertyType == typeof(bool) ? (object)XmlConvert.ToBoolean(value) : XmlConvert.ToDouble(value));
             }
             item.SerializedDrawingPrimes = ReadDrawing(element);
+            if (element.HasAttribute("BOMXML"))
+            {
+                item.BOMXML = element.GetAttribute("BOMXML");
+            }
             if (element.HasAttribute("BookDate"))
             {
                 item.POLineItem = new clsPOLineItem { BookDate = XmlConvert.ToDateTime(element.GetAttribute("BookDate"), XmlDateTimeSerializationMode.RoundtripKind) };
