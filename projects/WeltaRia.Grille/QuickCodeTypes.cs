@@ -5,18 +5,21 @@ namespace WeltaRia
     {
         Assembly,
         Full,
-        Full2,
         Standard,
-        FullyConfigured,
         QuickCodeDropDown,
         WindowSetStandards1,
         WindowSetStandards2,
         QuickCode,
         FullyConfigured1,
         MyPreset,
-        SerializedWindow,
-        Simple,
-        Windowset,
+        // WeltaRia.Data's local quick codes (by their tables: a fully configured window, a window set standard, a
+        // standard of the second kind, a window set at a number wide) under the names that 172's configurator and
+        // the local GetQuickCodeXML read them by.
+        FullyConfigured = Assembly,
+        SerializedWindow = Assembly,
+        Windowset = Full,
+        Full2 = WindowSetStandards2,
         WindowSetStandard2 = WindowSetStandards2,
+        Simple = Standard,
     }
 }
