@@ -13,11 +13,10 @@ namespace PKTestAutomation.Tests
     public class RunPKAutomationTemplateTests
     {
         /// <summary>
-        /// Main makes the application object over the local database beside it (its newest PK
-        /// version), then refuses a template ID that is not a number, before any server call.
+        /// Runs Main as its start does, over a local database beside it that holds a PK version
+        /// (Main takes its newest), with the given arguments; returns the log it wrote.
         /// </summary>
-        [Fact]
-        public void MainSetsUpOverTheLocalDatabaseThenRefusesATemplateIDThatIsNotANumber()
+        private static string RunMain(string[] args)
         {
             Assembly program = typeof(PKAutomationHelper).Assembly;
             string folder = Path.GetDirectoryName(program.Location);
@@ -41,13 +40,8 @@ namespace PKTestAutomation.Tests
 
                 program.GetType("PKTestAutomation.RunPKAutomationTemplate")
                     .GetMethod("Main", BindingFlags.NonPublic | BindingFlags.Static)
-                    .Invoke(null, new object[] { new[] { "five" } });
-
-                string text = File.ReadAllText(log);
-                Assert.Contains("The PK Automation process has begun.", text);
-                Assert.Contains("must be provided in Integer format", text);
-                Assert.Contains("The PK automation process is complete.", text);
-                Assert.DoesNotContain("Exception", text);
+                    .Invoke(null, new object[] { args });
+                return File.ReadAllText(log);
             }
             finally
             {
@@ -56,6 +50,38 @@ namespace PKTestAutomation.Tests
                 File.Delete(database);
                 File.Delete(log);
             }
+        }
+
+        /// <summary>
+        /// Main makes the application object over the local database beside it, then refuses a
+        /// template ID that is not a number, or none at all, before any server call.
+        /// </summary>
+        [Fact]
+        public void MainSetsUpOverTheLocalDatabaseThenRefusesATemplateIDThatIsNotANumberOrNone()
+        {
+            string text = RunMain(new[] { "five" });
+            Assert.Contains("The PK Automation process has begun.", text);
+            Assert.Contains("must be provided in Integer format", text);
+            Assert.Contains("The PK automation process is complete.", text);
+            Assert.DoesNotContain("Exception", text);
+
+            text = RunMain(new string[0]);
+            Assert.Contains("A conformance rule test template was not specified.", text);
+            Assert.Contains("The PK automation process is complete.", text);
+            Assert.DoesNotContain("Exception", text);
+        }
+
+        /// <summary>
+        /// With a template ID, Main reads the template through the server data access; no SQL Server
+        /// answers here, so its error is logged and no mail is sent.
+        /// </summary>
+        [Fact]
+        public void MainWithATemplateIDReachesTheServerForTheTemplate()
+        {
+            string text = RunMain(new[] { "7" });
+            Assert.DoesNotContain("must be provided", text);
+            Assert.Contains("at ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL.GetPKTestTemplate", text);
+            Assert.Contains("The PK automation process is complete.", text);
         }
     }
 }
