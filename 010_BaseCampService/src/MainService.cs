@@ -187,6 +187,8 @@ namespace BaseCampService
                 m_oTimerSelfUpdate = new System.Threading.Timer(new System.Threading.TimerCallback(ProcessSelfUpdateEvent), null,
                     MILLISECONDS_PER_SECOND * 10, m_lUpdaterTimerMS);
 
+                StartColdStartTimer();
+
                 StartDelayTimer();
 
                 CheckForTrayUpdates();

@@ -70,6 +70,38 @@ namespace BaseCampService.Tests
             Assert.Equal(DateTime.MinValue, RunServiceWithAutoloaderWindow(dtNow.AddHours(2), dtNow.AddHours(3), 3000));
         }
 
+        /// <summary>
+        /// Once started, the service cold starts each client of ClientConfig.config.enc whose version
+        /// allows it: its ParadigmPlus.exe run with the client's user, password and "CS".
+        /// </summary>
+        [Fact]
+        public void ServiceStartColdStartsEachClient()
+        {
+            string sAppPath = Path.Combine(Path.GetTempPath(), "BaseCampTest" + Guid.NewGuid().ToString("N"));
+            string sClient = Path.Combine(sAppPath, "Client");
+            Directory.CreateDirectory(Path.Combine(sAppPath, "ServiceLogs"));
+            Directory.CreateDirectory(sClient);
+            File.WriteAllText(Path.Combine(sAppPath, "DevConfig.xml"), "<DevConfig><WebServices>http://127.0.0.1:9/BaseCampServices.asmx</WebServices></DevConfig>");
+            File.WriteAllText(Path.Combine(sClient, "FENMERO_App.ver"), "3.5.3027.100");
+            // the client program: a script that writes its arguments
+            string sProgram = Path.Combine(sClient, "ParadigmPlus.exe");
+            File.WriteAllText(sProgram, "#!/bin/sh\necho \"$@\" > \"$(dirname \"$0\")/args.txt\"\n");
+            System.Diagnostics.Process.Start("chmod", "+x " + sProgram).WaitForExit();
+            ClientConfigList oClients = new ClientConfigList();
+            oClients.Add(new ClientConfig { Location = sClient + "\\ParadigmPlus.exe", ClientName = "Demo", UserName = "demo", Password = "secret" });
+            oClients.WriteConfig(Path.Combine(sAppPath, "ClientConfig.config.enc"));
+
+            MainService oService = new MainService(new LogFile(Path.Combine(Path.Combine(sAppPath, "ServiceLogs"), "error.log")), sAppPath);
+            typeof(ServiceBase).GetMethod("OnStart", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, new object[] { new string[0] });
+            string sArgs = Path.Combine(sClient, "args.txt");
+            for (int i = 0; i < 100 && !File.Exists(sArgs); i++)
+                Thread.Sleep(100);
+            typeof(ServiceBase).GetMethod("OnStop", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, null);
+
+            Assert.Equal("demo secret CS", File.Exists(sArgs) ? File.ReadAllText(sArgs).Trim() : null);
+            Directory.Delete(sAppPath, true);
+        }
+
         [Fact]
         public void AutoloaderArgumentsForCurrentClientOnTerminalServer()
         {
