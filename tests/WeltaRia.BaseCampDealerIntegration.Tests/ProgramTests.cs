@@ -116,6 +116,17 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
             Assert.Contains("Inputs.xml", aOutputs[1]);
         }
 
+        /// <summary>Without its credentials server ID (the second argument) the program ends and writes no Outputs.xml.</summary>
+        [Fact]
+        public void OneArgumentEndsWithoutOutputs()
+        {
+            DeleteCopies();
+
+            Program.Main(new[] { m_sClient });
+
+            Assert.False(File.Exists(Path.Combine(ProgramFolder, "Outputs.xml")));
+        }
+
         [Fact]
         public void RefusedSignInReportsInvalidCredentialsAndStops()
         {
