@@ -6,6 +6,9 @@
 //   Applications.xml   <Applications><Application Name=".." InstallName=".." [Zipped="True"] /></Applications>
 //   <application name>\   the files of each application, served to the client folder in 90 KB
 //                      chunks (GZip-compressed where the application is Zipped)
+//   Configurators.xml  <Configurators><Configurator ID="guid" Name=".." VersionID="guid" Version="n"
+//                        WorkingPath=".." PKVersion="n" SecondaryName=".." SecondaryClass=".." /></Configurators>
+//                      the configurators the server holds, each at its current version and PK version
 // Sign-in opens a session that lasts while the stand-in runs; a wrong password is refused. Status
 // and log calls go to Remote.log.
 using System;
@@ -70,9 +73,10 @@ namespace BaseCampWebServices
                     Add(oReply, Call.Method + "Result", "Failed");
                     return true;
                 case "GetServerConfigurators":
-                    // No configurator is served here: the server's list is empty.
+                    // The configurators of Configurators.xml, eight values each in the order the Autoloader reads them.
                     Add(oReply, Call.Method + "Result", "Success");
-                    AddList(oReply, "data", new string[0]);
+                    AddList(oReply, "data", Elements("Configurators.xml", "Configurator").SelectMany(c =>
+                        new[] { "ID", "Name", "VersionID", "Version", "WorkingPath", "PKVersion", "SecondaryName", "SecondaryClass" }.Select(c.GetAttribute)));
                     return true;
                 case "CheckDatabaseUpdate":
                 case "CheckBrandedDatabaseUpdate":
