@@ -1,6 +1,6 @@
 // Stand-in for the maker's SecureServices and AutoloaderServices (part of the BaseCampWebServices
 // stand-in): the SOAP web methods the Autoloader calls, answered from the data folder:
-//   Users.xml          <Users><User Name=".." Password=".." ID="guid" [Manufacturer="true"]>
+//   Users.xml          <Users><User Name=".." Password=".." ID="guid" [Manufacturer="true"] [Brands="1,2"]>
 //                        <Security>security XML</Security> <Group Name="..">security XML</Group>
 //                        <Client ID="guid" Name=".." [Inactive="true"] [Prospect="true"] /></User></Users>
 //   Applications.xml   <Applications><Application Name=".." InstallName=".." [Zipped="True"] /></Applications>
@@ -69,8 +69,19 @@ namespace BaseCampWebServices
                         .Where(File.Exists).Select(Hash).FirstOrDefault() ?? string.Empty));
                     return true;
                 case "GetCurrentConfiguratorPKInformation":
-                    // No configurator nor product knowledge is served here.
-                    Add(oReply, Call.Method + "Result", "Failed");
+                    // The configurator's current version, working path and PK version from Configurators.xml;
+                    // the user's brands are those its Brands attribute lists (none listed: all brands).
+                    XmlElement oConfigurator = Elements("Configurators.xml", "Configurator").FirstOrDefault(c => SameGuid(c.GetAttribute("ID"), Call["configuratorID"]));
+                    XmlElement oBrandsUser = User(Call["userID"]);
+                    string sBrands = oBrandsUser == null ? string.Empty : oBrandsUser.GetAttribute("Brands");
+                    Add(oReply, Call.Method + "Result", oConfigurator == null || oBrandsUser == null ? "Failed" : "Success");
+                    Add(oReply, "configuratorVersion", oConfigurator == null ? "0" : oConfigurator.GetAttribute("Version"));
+                    Add(oReply, "workingPath", oConfigurator == null ? string.Empty : oConfigurator.GetAttribute("WorkingPath"));
+                    Add(oReply, "pkVersion", oConfigurator == null ? "0" : oConfigurator.GetAttribute("PKVersion"));
+                    Add(oReply, "userHasAccessToAllBrands", sBrands.Length == 0 ? "true" : "false");
+                    XmlElement oUserBrands = Add(oReply, "userBrands", null);
+                    foreach (string sBrand in sBrands.Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries))
+                        Add(oUserBrands, "int", sBrand.Trim());
                     return true;
                 case "GetServerConfigurators":
                     // The configurators of Configurators.xml, eight values each in the order the Autoloader reads them.

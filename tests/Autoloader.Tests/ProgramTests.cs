@@ -118,10 +118,10 @@ namespace ZALDETIA.Autoloader.Tests
         public void Run_WithUserAndPasswordOnly_AsTheSchedulerStartsIt_ComparesTheServersConfigurators_AndDownloads()
         {
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
-            // Not run from a service, it reads the server's configurators too before the download: one the
-            // local database lacks is listed in the manifest as new, to be fetched at its version and PK version.
+            // Not run from a service, it reads the server's configurators too before the download: its own, which the
+            // local database lacks, is listed in the manifest as new, to be fetched at its version and PK version.
             Directory.CreateDirectory(m_sData);
-            File.WriteAllText(Path.Combine(m_sData, "Configurators.xml"), "<Configurators><Configurator ID=\"" + Guid.Empty.ToString().Replace('0', '7')
+            File.WriteAllText(Path.Combine(m_sData, "Configurators.xml"), "<Configurators><Configurator ID=\"" + AutoloaderLib.AutoloaderLib.CONFIGURATOR_ID
                 + "\" Name=\"Doors\" VersionID=\"" + Guid.Empty + "\" Version=\"4\" WorkingPath=\"Configurators\\DR\" PKVersion=\"12\" SecondaryName=\"\" SecondaryClass=\"\" /></Configurators>");
             Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1, new string[0]));
             Assert.Equal("new content", File.ReadAllText(Path.Combine(m_sRoot, "Temp", "a.txt")));
@@ -131,6 +131,8 @@ namespace ZALDETIA.Autoloader.Tests
             Assert.Equal("New", doors.GetAttribute("action"));
             Assert.Equal("open", ((System.Xml.XmlElement)doors.SelectSingleNode("Version[@newversion='4']")).GetAttribute("status"));
             Assert.Equal("open", ((System.Xml.XmlElement)doors.SelectSingleNode("PKVersion[@newversion='12']")).GetAttribute("status"));
+            Assert.Equal("open", ((System.Xml.XmlElement)manifest.SelectSingleNode("/AutoloaderManifest/ProductKnowledge[@newversion='12']")).GetAttribute("status"));
+            Assert.Contains("New configurator detected; new version: 4, old version: 0", Log());
         }
     
         private AutoloaderStatus Status()
