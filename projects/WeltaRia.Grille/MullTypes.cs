@@ -149,7 +149,7 @@ namespace WeltaRia
         MID,
         NEAR_CABINET,
         TB,
-        AnswersDiffer = -1,
         TUBE,
+        AnswersDiffer = -1,
     }
 }
