@@ -13,7 +13,7 @@ namespace ZALDETIA.ZALDETIAManager
     /// </summary>
     public class QuoteManager
     {
-        /// <summary>How a load ended; a lock held elsewhere leaves the quote unloaded.</summary>
+        /// <summary>How a load ended; a lock held elsewhere leaves the quote unloaded (the server tells who holds it).</summary>
         public enum LoadQuoteStatus
         {
             Success,
@@ -53,7 +53,11 @@ namespace ZALDETIA.ZALDETIAManager
             if (loadingOptions.CheckLocking)
             {
                 if (!oDA.LockQuoteExclusive(quote.QuotationID, oDA.UserID))
-                    return LoadQuoteStatus.LockedByAnotherUser;
+                {
+                    LockReason reason = IsRunningLocally ? LockReason.Locked : Remote.QuoteLocked(quote.QuotationID);
+                    return reason == LockReason.ServerProcessing ? LoadQuoteStatus.LockedForProcessing
+                        : reason == LockReason.ForMe ? LoadQuoteStatus.LockedByThisUser : LoadQuoteStatus.LockedByAnotherUser;
+                }
             }
             bool loaded;
             if (IsRunningLocally)
