@@ -23,6 +23,11 @@ namespace ZALDETIA.ApplicationObject
                 AppConfig.LoadSerialization(root.Element("AppConfig").Value);
             }
             User = parameters.User;
+            if (User == null && root.Element("User") != null)
+            {
+                User = new ZALDETIA.User.clsUser();
+                User.LoadSerialization(root.Element("User").Value);
+            }
         }
     }
 }
