@@ -2,16 +2,9 @@ using System;
 using System.Collections.Generic;
 namespace ZALDETIA.IntegrationLog
 {
+    /// <summary>A log entry found by a search, with its source's name and its quote's number; the entry's own values are the base class's, which the list of entries reads.</summary>
     public class IntegrationLogSearchResult : IntegrationLog
     {
-        public IntegrationLogType IntegrationLogType { get; set; }
-
-
-        public DateTime CreationDate { get; set; }
-        public int ID { get; set; }
-        public string Message { get; set; }
-        public int Source { get; set; }
-        public int TransactionID { get; set; }
         public string SourceName { get; set; }
         public string QuoteNumber { get; set; }
 
