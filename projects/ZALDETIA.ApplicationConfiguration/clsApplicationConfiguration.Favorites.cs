@@ -19,6 +19,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "MaxMyFavorites": if (int.TryParse(sValue, out iValue)) MaxMyFavorites = iValue; break;
                 case "SystemNameClientSingular": SystemNameClientSingular = sValue; break;
                 case "SystemNameClientPlural": SystemNameClientPlural = sValue; break;
+                default: ProcessServerSetting(Name, sValue, bValue); break;
             }
         }
     }

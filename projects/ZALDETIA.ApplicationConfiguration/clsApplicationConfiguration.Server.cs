@@ -3,7 +3,7 @@ using System.Collections.Generic;
 
 namespace ZALDETIA.ApplicationConfiguration
 {
-    /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
+    /// <summary>The members the server data access (RemoteDataAccessSQL) reads, from the configuration files as the other settings.</summary>
     public partial class clsApplicationConfiguration
     {
         /// <summary>Where the archive databases are (null when the configuration names none).</summary>
@@ -47,5 +47,57 @@ namespace ZALDETIA.ApplicationConfiguration
         public bool EnableProductFilterVersionFilteringRules { get; set; }
         public bool GenerateBOMOnClientMachine { get; set; }
         public bool GenerateBOMOnClientMachineForExternalUsers { get; set; }
+
+        /// <summary>The end of the settings' chain: these members, the user management's (029) and the unit-test run's (036), each by its own name.</summary>
+        private void ProcessServerSetting(string Name, string sValue, bool bValue)
+        {
+            int iValue;
+            bool bIsInt = int.TryParse(sValue, out iValue);
+            switch (Name)
+            {
+                case "EnableSoldToSearch": EnableSoldToSearch = sValue; break;
+                case "CommentRoomFieldTitle": CommentRoomFieldTitle = sValue; break;
+                case "IncludeIncompletePaymentsInTotals": IncludeIncompletePaymentsInTotals = bValue; break;
+                case "AddressReplaceTextForBilling": AddressReplaceTextForBilling = sValue; break;
+                case "CustomStoredProcedureToExecuteOnProjectSQLSave": CustomStoredProcedureToExecuteOnProjectSQLSave = sValue; break;
+                case "QuoteArchiveSearchFields": QuoteArchiveSearchFields = sValue; break;
+                case "SeparationMode":
+                    TormeVex.SeparationMode.SeparationMode eMode;
+                    if (Enum.TryParse(sValue, out eMode)) SeparationMode = eMode;
+                    break;
+                case "BrandFilter":
+                    TormeVex.BrandFilterType eFilter;
+                    if (Enum.TryParse(sValue, out eFilter)) BrandFilter = eFilter;
+                    break;
+                case "LineItemNotesFieldForReleaseScreensShippingInstructions": LineItemNotesFieldForReleaseScreensShippingInstructions = sValue; break;
+                case "GenerateLineItemHistoryForChildLines": GenerateLineItemHistoryForChildLines = bValue; break;
+                case "InstallationChargeLabel": InstallationChargeLabel = sValue; break;
+                case "GenerateLineItemHistoryForNumbersLessThanZero": GenerateLineItemHistoryForNumbersLessThanZero = bValue; break;
+                case "CheckForTranslatedPrefsGlobalChanges": CheckForTranslatedPrefsGlobalChanges = bValue; break;
+                case "SwitchToLatestDBSchemaVersion": SwitchToLatestDBSchemaVersion = bValue; break;
+                case "PrependClientIDToClientNameInSearch": PrependClientIDToClientNameInSearch = bValue; break;
+                case "AllowInternalUserClientAssociations": AllowInternalUserClientAssociations = bValue; break;
+                case "EnableTwoStepCompanyPricingFields": EnableTwoStepCompanyPricingFields = bValue; break;
+                case "ShowAllLinesForSpecialOrderLIMsInCustomProcess": ShowAllLinesForSpecialOrderLIMsInCustomProcess = bValue; break;
+                case "UseSnapshotTransaction": UseSnapshotTransaction = bValue; break;
+                case "ShowCustomQuoteStatusTab": ShowCustomQuoteStatusTab = bValue; break;
+                case "CustomStoredProcedureToExecuteOnSQLSave": CustomStoredProcedureToExecuteOnSQLSave = sValue; break;
+                case "SaveWorkflowQueueNotifications": SaveWorkflowQueueNotifications = bValue; break;
+                case "InstallationChargesUseMetricUnits": InstallationChargesUseMetricUnits = bValue; break;
+                case "SyncBrandFilteringBetweenUserAndClient": SyncBrandFilteringBetweenUserAndClient = bValue; break;
+                case "TwoStepStoresCustomerPricingInExtraFields": TwoStepStoresCustomerPricingInExtraFields = bValue; break;
+                case "EnableProductFilterVersionFilteringRules": EnableProductFilterVersionFilteringRules = bValue; break;
+                case "GenerateBOMOnClientMachine": GenerateBOMOnClientMachine = bValue; break;
+                case "GenerateBOMOnClientMachineForExternalUsers": GenerateBOMOnClientMachineForExternalUsers = bValue; break;
+                case "SyncClientDataToERP": DataSyncConfiguration.SyncClientDataToERP = bValue; break;
+                case "SyncDiscountsAndChargesDataToERP": DataSyncConfiguration.SyncDiscountsAndChargesDataToERP = bValue; break;
+                case "SyncQuoteHeaderFieldDataToERP": DataSyncConfiguration.SyncQuoteHeaderFieldDataToERP = bValue; break;
+                case "SyncUserMasterDataToERP": DataSyncConfiguration.SyncUserMasterDataToERP = bValue; break;
+                case "EnableDealerPrefix": if (bIsInt) EnableDealerPrefix = iValue; break;
+                case "UseWindowStoreFunctionality": UseWindowStoreFunctionality = bValue; break;
+                case "CanAssignSameGroupSecurityLevel": CanAssignSameGroupSecurityLevel = bValue; break;
+                case "GrossMarginRoundingPrecision": if (bIsInt) GrossMarginRoundingPrecision = iValue; break;
+            }
+        }
     }
 }

@@ -64,6 +64,22 @@ namespace ZALDETIA.ApplicationConfiguration.Tests
             Assert.False(note.VisibleAtQuoteLevel);
         }
 
+        /// <summary>The server data access's, the user management's and the unit-test run's settings are read by their names like the client's.</summary>
+        [Fact]
+        public void Constructor_ReadsTheSettingsTheServerUserManagementAndUnitTestRunRead()
+        {
+            clsApplicationConfiguration config = Load("<configuration />",
+                "<configuration><config SeparationMode=\"SeparateAtTactical\" UseSnapshotTransaction=\"True\" SyncClientDataToERP=\"True\" " +
+                "InstallationChargeLabel=\"Install\" EnableDealerPrefix=\"3\" GrossMarginRoundingPrecision=\"2\" /></configuration>");
+
+            Assert.Equal(TormeVex.SeparationMode.SeparationMode.SeparateAtTactical, config.SeparationMode);
+            Assert.True(config.UseSnapshotTransaction);
+            Assert.True(config.DataSyncConfiguration.SyncClientDataToERP);
+            Assert.Equal("Install", config.InstallationChargeLabel);
+            Assert.Equal(3, config.EnableDealerPrefix);
+            Assert.Equal(2, config.GrossMarginRoundingPrecision);
+        }
+
         [Fact]
         public void Constructor_WithoutFiles_KeepsDefaults()
         {
