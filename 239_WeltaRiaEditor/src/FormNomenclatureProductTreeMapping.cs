@@ -541,7 +541,7 @@ namespace WeltaRiaEditor
 
 		private void ConfigureProgressBarPopup()
 		{
-			m_oProgressBarPopup = new CommonLibrary.ZALDETIAThreadBox4("Saving...", "Saving Data");
+			m_oProgressBarPopup = new TormeVex.ZALDETIAThreadBox4("Saving...", "Saving Data");
 			m_oProgressBarPopup.CancelButtonVisible = false;
 			m_oProgressBarPopup.SetProgressBarStyleToMarquee();
 		}
@@ -566,7 +566,7 @@ namespace WeltaRiaEditor
 			if (e.Error != null)
 			{
 				// Show error
-				var oErrorHandlerForm = new Errorhandler.ErrorHandler(e.Error);
+				var oErrorHandlerForm = new ZALDETIA.Errorhandler.ErrorHandler(e.Error);
 				oErrorHandlerForm.ShowDialog(this);
 			}
 			else

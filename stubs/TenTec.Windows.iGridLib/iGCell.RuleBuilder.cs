@@ -124,6 +124,7 @@ namespace TenTec.Windows.iGridLib
             public iGCellStyle Style;
             public object AuxValue;
             public int ImageIndex = -1;
+            public int SpanCols = 1;
         }
     }
 }

@@ -5,6 +5,7 @@ namespace TenTec.Windows.iGridLib
     public enum iGContentAlignment
     {
         MiddleCenter,
-        MiddleLeft
+        MiddleLeft,
+        BottomCenter
     }
 }

@@ -1,12 +1,14 @@
 // Members of the iGrid stand-in's header (see iGrid.cs) that 278's condition control calls: its
-// one row of column headers, whose height is the header's.
+// rows of column headers (see iGrid.NomenclatureTreeMapping.cs), each as high as the header.
 namespace TenTec.Windows.iGridLib
 {
     public partial class iGHeader
     {
-        public iGHeaderRow[] Rows
+        private iGHeaderRowCollection m_oRows;
+
+        public iGHeaderRowCollection Rows
         {
-            get { return new[] { new iGHeaderRow(this) }; }
+            get { return m_oRows ?? (m_oRows = new iGHeaderRowCollection(this)); }
         }
     }
 

@@ -10,10 +10,11 @@ namespace TenTec.Windows.iGridLib
             return ApplyPattern(Add(), pattern);
         }
 
-        /// <summary>The row at the pattern's level, its cells' back colour the pattern style's.</summary>
+        /// <summary>The row at the pattern's level with its tree button, its cells' back colour the pattern style's.</summary>
         private static iGRow ApplyPattern(iGRow row, iGRowPattern pattern)
         {
             row.Level = pattern.Level;
+            row.TreeButton = pattern.TreeButton;
             if (pattern.CellStyle != null)
             {
                 row.CellStyle.BackColor = pattern.CellStyle.BackColor;
