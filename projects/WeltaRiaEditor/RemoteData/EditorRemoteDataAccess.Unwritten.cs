@@ -404,11 +404,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public Task<Dictionary<string, DataTable>> GetDataFromNomenclatureTablesAsync(string paradigmPlusConnectionString, IEnumerable<string> tableNames, IProgress<string>? progressReporter = null)
-        {
-            throw new NotImplementedException();
-        }
-
         public DiscountEffectiveDateList GetDiscountEffectiveDates(Guid discountID)
         {
             throw new NotImplementedException();
@@ -645,11 +640,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public void ImportItemGroupExtracts(ItemGroupExtractList oList, IStatusMessage oStatus)
-        {
-            throw new NotImplementedException();
-        }
-
-        public Task<ImportNomenclatureDataIntoDbOperationResult> ImportNomenclatureDataIntoDbAsync( string paradigmPlusConnectionString, IEnumerable<ProcessCSVFileOperationResult> inputs, IProgress<string>? progressReporter = null)
         {
             throw new NotImplementedException();
         }
