@@ -1,9 +1,10 @@
 // Members of the iGrid stand-in (see iGrid.cs) that 239's nomenclature product tree mapping calls:
-// header rows added above the columns' own (row 0), whose cells the header keeps (the stand-in
-// draws row 0 only), a header cell spanning columns, cell text alignment and word wrap, columns
-// made from a pattern and removed by index.
+// header rows added above the columns' own (row 0), their cells kept by the header and drawn over
+// the columns they span, cell text alignment and word wrap, columns made from a pattern and
+// removed by index.
 using System;
 using System.Collections.Generic;
+using System.Drawing;
 using System.Windows.Forms;
 
 namespace TenTec.Windows.iGridLib
@@ -50,7 +51,10 @@ namespace TenTec.Windows.iGridLib
     {
         private readonly Dictionary<Tuple<int, int>, DataGridViewCell> m_dUpperCells = new Dictionary<Tuple<int, int>, DataGridViewCell>();
 
-        /// <summary>The cell of an added header row over the column, made when first asked for.</summary>
+        private bool m_bPaintingHooked;
+
+        /// <summary>The cell of an added header row over the column, made when first asked for; the grid's
+        /// column headers then grow a line a header row and draw the added rows' cells.</summary>
         internal DataGridViewCell UpperCell(int rowIndex, int colIndex)
         {
             if (rowIndex >= Rows.Count)
@@ -62,7 +66,48 @@ namespace TenTec.Windows.iGridLib
                 cell = new DataGridViewTextBoxCell();
                 m_dUpperCells.Add(key, cell);
             }
+            if (!m_bPaintingHooked)
+            {
+                m_bPaintingHooked = true;
+                Owner.Grid.ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing;
+                Owner.Grid.ColumnHeadersHeight = Owner.Grid.ColumnHeadersHeight * Rows.Count;
+                Owner.Grid.CellPainting += OnGridCellPainting;
+            }
             return cell;
+        }
+
+        /// <summary>A column's header: its own text in the bottom line; above it, each added row's cell that
+        /// covers the column, its text centred over all the columns it spans.</summary>
+        private void OnGridCellPainting(object sender, DataGridViewCellPaintingEventArgs e)
+        {
+            if (e.RowIndex != -1 || e.ColumnIndex < 0)
+                return;
+            DataGridView grid = Owner.Grid;
+            Rectangle bounds = e.CellBounds;
+            int lineHeight = bounds.Height / Rows.Count;
+            e.PaintBackground(bounds, false);
+            Rectangle own = new Rectangle(bounds.X, bounds.Bottom - lineHeight, bounds.Width, lineHeight);
+            TextRenderer.DrawText(e.Graphics, Convert.ToString(e.FormattedValue), e.CellStyle.Font, own, e.CellStyle.ForeColor, TextFormatFlags.HorizontalCenter | TextFormatFlags.VerticalCenter | TextFormatFlags.WordBreak);
+            foreach (KeyValuePair<Tuple<int, int>, DataGridViewCell> upper in m_dUpperCells)
+            {
+                int start = upper.Key.Item2;
+                iGCell cell = new iGCell(Owner, upper.Value);
+                if (start > e.ColumnIndex || start + Math.Max(cell.SpanCols, 1) <= e.ColumnIndex || start >= grid.Columns.Count)
+                    continue;
+                int left = bounds.X, width = 0;
+                for (int c = start; c < Math.Min(start + Math.Max(cell.SpanCols, 1), grid.Columns.Count); c++)
+                {
+                    if (c < e.ColumnIndex)
+                        left -= grid.Columns[c].Width;
+                    width += grid.Columns[c].Width;
+                }
+                Rectangle span = new Rectangle(left, bounds.Bottom - lineHeight * (upper.Key.Item1 + 1), width, lineHeight);
+                e.Graphics.SetClip(bounds);
+                TextRenderer.DrawText(e.Graphics, Convert.ToString(cell.Value), e.CellStyle.Font, span, e.CellStyle.ForeColor, TextFormatFlags.HorizontalCenter | TextFormatFlags.VerticalCenter);
+                e.Graphics.DrawLine(SystemPens.ControlDark, bounds.X, span.Bottom - 1, bounds.Right, span.Bottom - 1);
+                e.Graphics.ResetClip();
+            }
+            e.Handled = true;
         }
     }
 
