@@ -1,7 +1,7 @@
 // Members of the iGrid stand-in (see iGrid.cs) that 239's nomenclature product tree mapping calls:
 // header rows added above the columns' own (row 0), their cells kept by the header and drawn over
-// the columns they span, cell text alignment and word wrap, columns made from a pattern and
-// removed by index.
+// the columns they span, the tree column's cells drawn indented by their row's level after the row's
+// tree button, cell text alignment and word wrap, columns made from a pattern and removed by index.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -107,6 +107,38 @@ namespace TenTec.Windows.iGridLib
                 e.Graphics.DrawLine(SystemPens.ControlDark, bounds.X, span.Bottom - 1, bounds.Right, span.Bottom - 1);
                 e.Graphics.ResetClip();
             }
+            e.Handled = true;
+        }
+    }
+
+    public partial class iGrid
+    {
+        /// <summary>A cell of the tree column: its text indented by its row's level, after a box showing + or -
+        /// where the row's tree button shows (Visible, or VisibleWhenAppropriate over rows of a deeper level).</summary>
+        private void OnGridTreeCellPainting(object sender, DataGridViewCellPaintingEventArgs e)
+        {
+            if (e.RowIndex < 0 || TreeCol == null || e.ColumnIndex != TreeCol.Index || !(m_oGrid.Rows[e.RowIndex].Tag is iGRow))
+                return;
+            iGRow row = Rows[e.RowIndex];
+            bool selected = (e.State & DataGridViewElementStates.Selected) != 0;
+            Rectangle bounds = e.CellBounds;
+            e.PaintBackground(bounds, selected);
+            if (selected)
+            {
+                using (Brush brush = new SolidBrush(e.CellStyle.SelectionBackColor))
+                    e.Graphics.FillRectangle(brush, bounds.X, bounds.Y, bounds.Width - 1, bounds.Height - 1);
+            }
+            Rectangle box = new Rectangle(bounds.X + 4 + row.Level * 16, bounds.Y + (bounds.Height - 9) / 2, 8, 8);
+            bool below = e.RowIndex + 1 < Rows.Count && Rows[e.RowIndex + 1].Level > row.Level;
+            if (row.TreeButton == iGTreeButtonState.Visible || (row.TreeButton == iGTreeButtonState.VisibleWhenAppropriate && below))
+            {
+                e.Graphics.DrawRectangle(SystemPens.ControlDark, box);
+                e.Graphics.DrawLine(SystemPens.ControlText, box.X + 2, box.Y + 4, box.Right - 2, box.Y + 4);
+                if (!row.Expanded)
+                    e.Graphics.DrawLine(SystemPens.ControlText, box.X + 4, box.Y + 2, box.X + 4, box.Bottom - 2);
+            }
+            Rectangle text = new Rectangle(box.Right + 4, bounds.Y, Math.Max(bounds.Right - box.Right - 4, 0), bounds.Height);
+            TextRenderer.DrawText(e.Graphics, Convert.ToString(e.FormattedValue), e.CellStyle.Font, text, selected ? e.CellStyle.SelectionForeColor : e.CellStyle.ForeColor, TextFormatFlags.VerticalCenter | TextFormatFlags.Left | TextFormatFlags.EndEllipsis);
             e.Handled = true;
         }
     }

@@ -23,8 +23,19 @@ namespace TenTec.Windows.iGridLib
 
         public bool StretchComboButton { get; set; }
 
-        /// <summary>The column that shows the rows' tree (their levels).</summary>
-        public iGCol TreeCol { get; set; }
+        private iGCol m_oTreeCol;
+
+        /// <summary>The column that shows the rows' tree (their levels, see iGrid.NomenclatureTreeMapping.cs).</summary>
+        public iGCol TreeCol
+        {
+            get { return m_oTreeCol; }
+            set
+            {
+                if (m_oTreeCol == null && value != null)
+                    m_oGrid.CellPainting += OnGridTreeCellPainting;
+                m_oTreeCol = value;
+            }
+        }
 
         public iGTreeLines TreeLines { get; } = new iGTreeLines();
     }
