@@ -8,5 +8,6 @@ namespace WeltaRia.Data
         Parent,
         None,
         eGuidedProductSelection,
+        CommonAttributes,
     }
 }

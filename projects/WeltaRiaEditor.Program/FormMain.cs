@@ -563,7 +563,7 @@ namespace WeltaRiaEditor
             });
         }
         private void mnuSettingsManufacturerBrands_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuSettingsNomenclature_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuSettingsNomenclature_Click(object sender, EventArgs e) { ShowScreen(() => new FormNomenclatureEntryPoint(AppObject)); }
         private void mnuSettingsRoom_Click(object sender, EventArgs e) { ShowScreen(() => new FormRoomEditor(AppObject)); }
         private void mnuSizeRecommendationAwardsSetup_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuStackingProcess_Click(object sender, EventArgs e)
