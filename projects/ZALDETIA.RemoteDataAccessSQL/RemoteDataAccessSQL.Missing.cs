@@ -72,18 +72,51 @@ namespace ZALDETIA.RemoteDataAccessSQL
             AddFieldParameters(cmd, lineItem);
         }
 
-        /// <summary>Fills the master from its LineItemMaster row; the drawing needs loading when the row names a drawing hash.</summary>
+        /// <summary>The LineItemMaster columns the master holds under another name (as the version one load reads them).</summary>
+        private static readonly Dictionary<string, string> LineItemMasterColumns = new Dictionary<string, string>
+        {
+            { "UnitDrawingComp", "SerializedDrawingPrimesNative" }, { "SpecialUnitDrawingComp", "SpecialUnitDrawingNative" },
+            { "HashCodeNoLineItemNumbers", "HashCodeNoLineNumbers" }, { "TotalPrice", "Price" }, { "MasterName", "LineItemMasterName" },
+            { "PKVersion", "ProductKnowledgeVer" }, { "LineNumber", "Number" }, { "FromQuoteTemplate", "isFromQuoteTemplate" },
+            { "UnitConfigHashCode", "UnitConfigurationHashCode" }, { "UnitConfigHashCodeCheckDigit", "UnitConfigurationHashCheckDigit" },
+            { "UnitDrawingHashCodeCheckDigit", "UnitDrawingHashCheckDigit" }
+        };
+
+        /// <summary>Fills the master from its LineItemMaster row; the drawing needs loading from its hash when the row holds none.</summary>
         private void FillLineItemMasterObject(clsLineItemMaster lineItemMaster, IDataRecord row, ref bool loadUnitDrawing)
         {
             ModelData.Fill(lineItemMaster, row);
-            loadUnitDrawing = !string.IsNullOrEmpty(lineItemMaster.UnitDrawingHashCode);
+            DataTable renamed = new DataTable();
+            List<object> values = new List<object>();
+            for (int i = 0; i < row.FieldCount; i++)
+            {
+                string property;
+                if (row.IsDBNull(i))
+                    continue;
+                if (LineItemMasterColumns.TryGetValue(row.GetName(i), out property))
+                {
+                    renamed.Columns.Add(property, row.GetFieldType(i));
+                    values.Add(row.GetValue(i));
+                }
+                else if (row.GetName(i) == "DealerVendorID")
+                    lineItemMaster.DealerVendor.VendorID = Convert.ToInt32(row[i]);
+                else if (row.GetName(i) == "DealerVendorQuoteID")
+                    lineItemMaster.DealerVendor.QuoteID = (Guid)row[i];
+                else if (row.GetName(i) == "ReportValues")
+                    lineItemMaster.ReportValues.LoadBinarySerialization(Zip.UnZipDataByte((byte[])row[i]));
+            }
+            ModelData.Fill(lineItemMaster, renamed.Rows.Add(values.ToArray()));
+            lineItemMaster.OriginalLineItemMasterID = lineItemMaster.LineItemMasterID;
+            lineItemMaster.OrigNumber = lineItemMaster.Number;
+            lineItemMaster.OriginalUnitConfigurationHashCode = lineItemMaster.UnitConfigurationHashCode;
+            loadUnitDrawing = lineItemMaster.SerializedDrawingPrimesNative == null;
         }
 
-        /// <summary>Loads the master's line items (from its LineItems rows, in line number order) with their related tables.</summary>
+        /// <summary>Loads the master's line items (from its LineItems rows, in line number order) with their related tables; child lines come with their parents.</summary>
         private void LoadAllLineItemsForMaster(Guid lineItemMasterID, clsLineItemMaster lineItemMaster, QuoteRowSchemaVersions version, LineLoadingOptions loadingOptions, SqlConnection conn)
         {
             List<clsLineItem> lines = new List<clsLineItem>();
-            using (SqlCommand cmd = new SqlCommand("SELECT * FROM LineItems WHERE LineItemMasterID = @LineItemMasterID ORDER BY Number", conn))
+            using (SqlCommand cmd = new SqlCommand("SELECT * FROM LineItems WHERE LineItemMasterID = @LineItemMasterID AND ParentLineItemID IS NULL ORDER BY LineNumber", conn))
             {
                 cmd.CommandTimeout = CommandTimeOut;
                 cmd.Parameters.AddWithValue("@LineItemMasterID", lineItemMasterID);
@@ -162,12 +195,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         private void LoadQuoteProductGroupDates(clsQuotation quote, SqlConnection conn)
         {
-            LoadRow(quote, "QuoteProductGroupDates", "QuoteID", quote.QuotationID, conn);
+            LoadRow(quote, "QuoteDates", "QuoteID", quote.QuotationID, conn);
         }
 
         private void LoadLineItemProductGroupDates(clsLineItem lineItem, SqlConnection conn)
         {
-            LoadRow(lineItem, "LineItemProductGroupDates", "LineItemID", lineItem.LineItemID, conn);
+            LoadRow(lineItem, "LineItemDates", "LineItemID", lineItem.LineItemID, conn);
         }
 
         private void LoadLineItemsTaxes(clsLineItem lineItem, SqlConnection conn)
@@ -178,28 +211,37 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <summary>The attachments SaveQuoteSpecialOrderAttachment wrote (QuoteSpecialOrderAttachment).</summary>
         private void LoadQuoteSpecialOrderAttachment(clsQuotation quote, SqlConnection conn)
         {
-            quote.SpecialOrderAttachmentDataMulti = LoadAttachments("QuoteSpecialOrderAttachment", "QuoteID", quote.QuotationID, conn);
+            string[] names;
+            quote.SpecialOrderAttachmentDataMulti = LoadAttachments("QuoteSpecialOrderAttachment", "QuoteID", quote.QuotationID, conn, out names);
         }
 
         /// <summary>The attachments SaveLineItemSpecialOrderAttachment wrote (LineItemsSpecialOrderAttachment).</summary>
         private void LoadLineItemSpecialOrderAttachment(clsLineItem lineItem, SqlConnection conn)
         {
-            lineItem.SpecialOrderAttachmentDataMulti = LoadAttachments("LineItemsSpecialOrderAttachment", "LineItemID", lineItem.LineItemID, conn);
+            string[] names;
+            lineItem.SpecialOrderAttachmentDataMulti = LoadAttachments("LineItemsSpecialOrderAttachment", "LineItemID", lineItem.LineItemID, conn, out names);
+            lineItem.SpecialOrderAttachmentFileNameMulti = names;
         }
 
-        private byte[][] LoadAttachments(string table, string keyColumn, Guid key, SqlConnection conn)
+        /// <summary>The attachments' data, and their file names (which the saves take the rows from).</summary>
+        private byte[][] LoadAttachments(string table, string keyColumn, Guid key, SqlConnection conn, out string[] fileNames)
         {
             List<byte[]> attachments = new List<byte[]>();
-            using (SqlCommand cmd = new SqlCommand("SELECT SpecialOrderAttachmentData FROM " + table + " WHERE " + keyColumn + " = @Key", conn))
+            List<string> names = new List<string>();
+            using (SqlCommand cmd = new SqlCommand("SELECT SpecialOrderAttachmentData, SpecialOrderAttachmentFileName FROM " + table + " WHERE " + keyColumn + " = @Key", conn))
             {
                 cmd.CommandTimeout = CommandTimeOut;
                 cmd.Parameters.AddWithValue("@Key", key);
                 using (SqlDataReader reader = cmd.ExecuteReader())
                 {
                     while (reader.Read())
+                    {
                         attachments.Add(reader.IsDBNull(0) ? new byte[0] : (byte[])reader[0]);
+                        names.Add(reader.IsDBNull(1) ? string.Empty : reader.GetString(1));
+                    }
                 }
             }
+            fileNames = names.ToArray();
             return attachments.ToArray();
         }
 
@@ -248,35 +290,45 @@ namespace ZALDETIA.RemoteDataAccessSQL
             quote.NonFENMEROVendorNames = string.Join(", ", names);
         }
 
-        /// <summary>Replaces the line's applied promotions (LineItemPromotions) with its current ones.</summary>
+        /// <summary>
+        /// Replaces the line's applied promotions with its current ones, keyed by the line's integer ID
+        /// (as 173's LoadLineItemPromotions reads them back, with their unit counts); as 276's version
+        /// of this member does it, within the connection.
+        /// </summary>
         private void UpdateLineItemPromotions(clsLineItem lineItem, SqlConnection conn, long? lineItemIDInt)
         {
-            using (SqlCommand cmd = new SqlCommand("DELETE FROM LineItemPromotions WHERE LineItemID = @LineItemID", conn))
+            if (lineItem.AppliedPromotions.Count == 0)
+                return;
+            if (!lineItemIDInt.HasValue)
+                throw new NullReferenceException("Line item promotions require that the LineItems table be updated to use LineItemIDInt values.");
+            using (SqlCommand cmd = new SqlCommand("dbo.DeleteLineItemPromotions", conn) { CommandType = CommandType.StoredProcedure, CommandTimeout = CommandTimeOut })
             {
-                cmd.Parameters.AddWithValue("@LineItemID", lineItem.LineItemID);
+                cmd.Parameters.AddWithValue("@LineItemIDInt", lineItemIDInt);
                 cmd.ExecuteNonQuery();
-                cmd.CommandText = "INSERT INTO LineItemPromotions (LineItemID, LineItemIDInt, PromotionID) VALUES (@LineItemID, @LineItemIDInt, @PromotionID)";
-                cmd.Parameters.AddWithValue("@LineItemIDInt", (object)lineItemIDInt ?? DBNull.Value);
+                cmd.CommandText = "dbo.AddLineItemPromotion";
                 SqlParameter promotion = cmd.Parameters.Add("@PromotionID", SqlDbType.Int);
-                if (lineItem.AppliedPromotions != null)
+                SqlParameter qualifying = cmd.Parameters.Add("@QualifyingUnitCount", SqlDbType.Int);
+                SqlParameter applied = cmd.Parameters.Add("@AppliedUnitCount", SqlDbType.Int);
+                foreach (AppliedPromotion promo in lineItem.AppliedPromotions)
                 {
-                    foreach (AppliedPromotion applied in lineItem.AppliedPromotions)
-                    {
-                        promotion.Value = applied.PromotionID;
-                        cmd.ExecuteNonQuery();
-                    }
+                    promotion.Value = promo.PromotionID;
+                    qualifying.Value = promo.QualifyingUnitCount;
+                    applied.Value = promo.AppliedUnitCount;
+                    cmd.ExecuteNonQuery();
                 }
             }
         }
 
-        /// <summary>Writes the line's customer integration fields (LineItemCustomerIntegration).</summary>
+        /// <summary>Writes the line's EDI string, which LoadEDIString reads back (dbo.SaveLineItemEDIString, as 276's version of this member); none leaves the stored one.</summary>
         private void UpdateLineItemCustomerIntegrationData(clsLineItem lineItem, SqlConnection conn, DateTime quoteLastModified)
         {
-            using (SqlCommand cmd = new SqlCommand("DELETE FROM LineItemCustomerIntegration WHERE LineItemID = @LineItemID; INSERT INTO LineItemCustomerIntegration (LineItemID, CustomerIntegrationID, LastModified) VALUES (@LineItemID, @CustomerIntegrationID, @LastModified)", conn))
+            if (lineItem == null || string.IsNullOrEmpty(lineItem.EDIString))
+                return;
+            using (SqlCommand cmd = new SqlCommand("dbo.SaveLineItemEDIString", conn) { CommandType = CommandType.StoredProcedure, CommandTimeout = CommandTimeOut })
             {
                 cmd.Parameters.AddWithValue("@LineItemID", lineItem.LineItemID);
-                cmd.Parameters.AddWithValue("@CustomerIntegrationID", (object)lineItem.CustomerIntegrationID ?? DBNull.Value);
-                cmd.Parameters.AddWithValue("@LastModified", quoteLastModified);
+                cmd.Parameters.AddWithValue("@EDIString", lineItem.EDIString);
+                cmd.Parameters.AddWithValue("@QuoteLastModified", quoteLastModified);
                 cmd.ExecuteNonQuery();
             }
         }

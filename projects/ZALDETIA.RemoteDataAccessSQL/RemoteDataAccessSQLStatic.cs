@@ -32,7 +32,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         public static List<Guid> GetLineItemIDsFromLineItemMasterID(SqlConnection connection, int commandTimeout, Guid lineItemMasterID)
         {
             List<Guid> ids = new List<Guid>();
-            using (SqlCommand command = new SqlCommand("SELECT LineItemID FROM LineItems WHERE LineItemMasterID = @LineItemMasterID ORDER BY Number", connection))
+            using (SqlCommand command = new SqlCommand("SELECT LineItemID FROM LineItems WHERE LineItemMasterID = @LineItemMasterID ORDER BY LineNumber", connection))
             {
                 command.CommandTimeout = commandTimeout;
                 command.Parameters.AddWithValue("@LineItemMasterID", lineItemMasterID);
@@ -52,7 +52,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         public static LineItemIDList GetLineItemIDListForUnitConfigConversion(SqlConnection connection, int commandTimeout, Guid lineItemMasterID, ref List<Guid> lineItemIDs)
         {
             List<KeyValuePair<Guid, Guid>> lines = new List<KeyValuePair<Guid, Guid>>();
-            using (SqlCommand command = new SqlCommand("SELECT LineItemID, ParentLineItemID FROM LineItems WHERE LineItemMasterID = @LineItemMasterID ORDER BY Number", connection))
+            using (SqlCommand command = new SqlCommand("SELECT LineItemID, ParentLineItemID FROM LineItems WHERE LineItemMasterID = @LineItemMasterID ORDER BY LineNumber", connection))
             {
                 command.CommandTimeout = commandTimeout;
                 command.Parameters.AddWithValue("@LineItemMasterID", lineItemMasterID);
@@ -154,22 +154,20 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         /// <summary>
         /// Stores the drawing under its hash code and check digit unless one is stored already
-        /// (drawings without a hash code or without data are not stored). The checkout database
-        /// and client version name a checked-out copy of the data; the central database is used
-        /// when the name is empty.
+        /// (drawings without a hash code or without data are not stored). The prior hash code and
+        /// check digit are those the line's saved row holds: when they are the same, its drawing is
+        /// stored already.
         /// </summary>
-        public static void EnsureUnitDrawingHashEntryExists(string hashCode, int checkDigit, byte[] serializedDrawingPrimes, SqlConnection connection, int commandTimeout, string checkoutDatabaseName, int clientVersionID)
+        public static void EnsureUnitDrawingHashEntryExists(string hashCode, int checkDigit, byte[] serializedDrawingPrimes, SqlConnection connection, int commandTimeout, string priorHashCode, int priorCheckDigit)
         {
-            if (string.IsNullOrEmpty(hashCode) || serializedDrawingPrimes == null)
+            if (string.IsNullOrEmpty(hashCode) || serializedDrawingPrimes == null || (hashCode == priorHashCode && checkDigit == priorCheckDigit))
                 return;
-            string table = string.IsNullOrEmpty(checkoutDatabaseName) ? "UnitDrawingHashes" : "[" + checkoutDatabaseName.Replace("]", "]]") + "].dbo.UnitDrawingHashes";
-            using (SqlCommand command = new SqlCommand("IF NOT EXISTS (SELECT 1 FROM " + table + " WHERE HashCode = @HashCode AND [Checksum] = @Checksum) INSERT INTO " + table + " (HashCode, [Checksum], DrawingPrimes, ClientVersionID) VALUES (@HashCode, @Checksum, @DrawingPrimes, @ClientVersionID)", connection))
+            using (SqlCommand command = new SqlCommand("IF NOT EXISTS (SELECT 1 FROM UnitDrawingHashes WHERE HashCode = @HashCode AND [Checksum] = @Checksum) INSERT INTO UnitDrawingHashes (HashCode, [Checksum], DrawingPrimes) VALUES (@HashCode, @Checksum, @DrawingPrimes)", connection))
             {
                 command.CommandTimeout = commandTimeout;
                 command.Parameters.AddWithValue("@HashCode", hashCode);
                 command.Parameters.AddWithValue("@Checksum", checkDigit);
                 command.Parameters.AddWithValue("@DrawingPrimes", Zip.ZipData(serializedDrawingPrimes));
-                command.Parameters.AddWithValue("@ClientVersionID", clientVersionID);
                 command.ExecuteNonQuery();
             }
         }
