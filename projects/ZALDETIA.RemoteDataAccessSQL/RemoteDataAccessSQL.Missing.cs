@@ -179,9 +179,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
         }
 
         /// <summary>Fills the object from the row of the table for the key, when there is one.</summary>
-        private void LoadRow(object target, string table, string keyColumn, Guid key, SqlConnection conn)
+        private void LoadRow(object target, string table, string keyColumn, Guid key, SqlConnection conn, string columns = "*")
         {
-            using (SqlCommand cmd = new SqlCommand("SELECT * FROM " + table + " WHERE " + keyColumn + " = @Key", conn))
+            using (SqlCommand cmd = new SqlCommand("SELECT " + columns + " FROM " + table + " WHERE " + keyColumn + " = @Key", conn))
             {
                 cmd.CommandTimeout = CommandTimeOut;
                 cmd.Parameters.AddWithValue("@Key", key);
@@ -205,7 +205,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         private void LoadLineItemsTaxes(clsLineItem lineItem, SqlConnection conn)
         {
-            LoadRow(lineItem, "LineItemsTaxes", "LineItemID", lineItem.LineItemID, conn);
+            LoadRow(lineItem, "LineItemsTaxes", "LineItemID", lineItem.LineItemID, conn, "*, SurtaxAmount AS TotalSurtaxAmt");
         }
 
         /// <summary>The attachments SaveQuoteSpecialOrderAttachment wrote (QuoteSpecialOrderAttachment).</summary>
@@ -254,7 +254,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
         private List<LineItemMasterDealerVendor> LoadDealerVendors(Guid quoteID, SqlConnection conn)
         {
             List<LineItemMasterDealerVendor> vendors = new List<LineItemMasterDealerVendor>();
-            using (SqlCommand cmd = new SqlCommand("SELECT * FROM DealerVendorQuotes WHERE QuoteID = @QuoteID", conn))
+            // The columns as SaveDealerVendorQuotes writes them (QuoteID is the quote's own).
+            using (SqlCommand cmd = new SqlCommand("SELECT DealerVendorID AS VendorID, DealerVendorQuoteNumber AS QuoteNumber, DealerVendorQuoteID AS QuoteID, LineItemCount, VendorQuoteStatus, ErrorMessage, QuoteXML FROM DealerVendorQuotes WHERE QuoteID = @QuoteID", conn))
             {
                 cmd.CommandTimeout = CommandTimeOut;
                 cmd.Parameters.AddWithValue("@QuoteID", quoteID);
@@ -264,6 +265,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     {
                         LineItemMasterDealerVendor vendor = new LineItemMasterDealerVendor();
                         ModelData.Fill(vendor, reader);
+                        if (!reader.IsDBNull(6))
+                            vendor.QuoteXML = Zip.UnZipData((byte[])reader[6]);
                         vendors.Add(vendor);
                     }
                 }
