@@ -172,10 +172,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
             }
         }
 
-        /// <summary>The version of the licence agreement the user accepted; 0 when none.</summary>
+        /// <summary>The version of the licence agreement the user accepted (Users.EULAVersion, as user management keeps it); 0 when none.</summary>
         public static int GetEULAAcceptedVersion(SqlConnection connection, Guid userID)
         {
-            using (SqlCommand command = new SqlCommand("SELECT EULAAcceptedVersion FROM Users WHERE UserID = @UserID", connection))
+            using (SqlCommand command = new SqlCommand("SELECT EULAVersion FROM Users WHERE UserID = @UserID", connection))
             {
                 command.Parameters.AddWithValue("@UserID", userID);
                 object version = command.ExecuteScalar();
@@ -185,7 +185,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         public static void UpdateEULAAcceptance(SqlConnection connection, Guid userID, int acceptedVersion)
         {
-            using (SqlCommand command = new SqlCommand("UPDATE Users SET EULAAcceptedVersion = @Version, EULAAcceptedDate = GETDATE() WHERE UserID = @UserID", connection))
+            using (SqlCommand command = new SqlCommand("UPDATE Users SET EULAVersion = @Version WHERE UserID = @UserID", connection))
             {
                 command.Parameters.AddWithValue("@Version", acceptedVersion);
                 command.Parameters.AddWithValue("@UserID", userID);
@@ -245,10 +245,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
             }
         }
 
-        /// <summary>How the quote's hash codes were made; the first version when the quote stores none.</summary>
+        /// <summary>How the quote's hash codes were made (Quotes2, where the quote save writes it); the first version when the quote stores none.</summary>
         public static QuoteHashCodeTypeVersion GetQuoteHashCodeTypeVersion(Guid quoteID, SqlConnection connection)
         {
-            using (SqlCommand command = new SqlCommand("SELECT HashCodeTypeVersion FROM Quotes WHERE QuoteID = @QuoteID", connection))
+            using (SqlCommand command = new SqlCommand("SELECT HashCodeTypeVersion FROM Quotes2 WHERE QuoteID = @QuoteID", connection))
             {
                 command.Parameters.AddWithValue("@QuoteID", quoteID);
                 object version = command.ExecuteScalar();
