@@ -137,10 +137,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
             }
         }
 
-        /// <summary>The version one line row has no tables beside it: the row is the whole line.</summary>
+        /// <summary>The version one line row has no tables beside it: the row is the whole line (the columns the line names otherwise under its names).</summary>
         private void LoadLineItemSchemaVersionOne(clsLineItem lineItem, SqlConnection conn, LineItemTables tablesInUse, LineLoadingOptions loadingOptions)
         {
-            using (SqlCommand cmd = new SqlCommand("SELECT * FROM LineItems WHERE LineItemID = @LineItemID", conn))
+            using (SqlCommand cmd = new SqlCommand("SELECT *, LineNumber AS Number, UnitDrawingComp AS SerializedDrawingPrimesNative, UnitDrawingHashCodeCheckDigit AS UnitDrawingHashCheckDigit FROM LineItems WHERE LineItemID = @LineItemID", conn))
             {
                 cmd.CommandTimeout = CommandTimeOut;
                 cmd.Parameters.AddWithValue("@LineItemID", lineItem.LineItemID);
