@@ -20,7 +20,7 @@ namespace ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQLResources
 
         public static string LineItemCopiedFromUnsavedQuote
         {
-            get { return "Line item copied from an unsaved quote"; }
+            get { return "Line item copied from an unsaved {0}"; }
         }
 
         public static string QuoteCopiedFromUnsavedQuote
