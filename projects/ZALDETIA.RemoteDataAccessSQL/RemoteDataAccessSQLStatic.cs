@@ -32,7 +32,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         public static List<Guid> GetLineItemIDsFromLineItemMasterID(SqlConnection connection, int commandTimeout, Guid lineItemMasterID)
         {
             List<Guid> ids = new List<Guid>();
-            using (SqlCommand command = new SqlCommand("SELECT LineItemID FROM LineItems WHERE LineItemMasterID = @LineItemMasterID ORDER BY Number", connection))
+            using (SqlCommand command = new SqlCommand("SELECT LineItemID FROM LineItems WHERE LineItemMasterID = @LineItemMasterID ORDER BY LineNumber", connection))
             {
                 command.CommandTimeout = commandTimeout;
                 command.Parameters.AddWithValue("@LineItemMasterID", lineItemMasterID);
@@ -52,7 +52,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         public static LineItemIDList GetLineItemIDListForUnitConfigConversion(SqlConnection connection, int commandTimeout, Guid lineItemMasterID, ref List<Guid> lineItemIDs)
         {
             List<KeyValuePair<Guid, Guid>> lines = new List<KeyValuePair<Guid, Guid>>();
-            using (SqlCommand command = new SqlCommand("SELECT LineItemID, ParentLineItemID FROM LineItems WHERE LineItemMasterID = @LineItemMasterID ORDER BY Number", connection))
+            using (SqlCommand command = new SqlCommand("SELECT LineItemID, ParentLineItemID FROM LineItems WHERE LineItemMasterID = @LineItemMasterID ORDER BY LineNumber", connection))
             {
                 command.CommandTimeout = commandTimeout;
                 command.Parameters.AddWithValue("@LineItemMasterID", lineItemMasterID);
@@ -154,30 +154,28 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         /// <summary>
         /// Stores the drawing under its hash code and check digit unless one is stored already
-        /// (drawings without a hash code or without data are not stored). The checkout database
-        /// and client version name a checked-out copy of the data; the central database is used
-        /// when the name is empty.
+        /// (drawings without a hash code or without data are not stored). The prior hash code and
+        /// check digit are those the line's saved row holds: when they are the same, its drawing is
+        /// stored already.
         /// </summary>
-        public static void EnsureUnitDrawingHashEntryExists(string hashCode, int checkDigit, byte[] serializedDrawingPrimes, SqlConnection connection, int commandTimeout, string checkoutDatabaseName, int clientVersionID)
+        public static void EnsureUnitDrawingHashEntryExists(string hashCode, int checkDigit, byte[] serializedDrawingPrimes, SqlConnection connection, int commandTimeout, string priorHashCode, int priorCheckDigit)
         {
-            if (string.IsNullOrEmpty(hashCode) || serializedDrawingPrimes == null)
+            if (string.IsNullOrEmpty(hashCode) || serializedDrawingPrimes == null || (hashCode == priorHashCode && checkDigit == priorCheckDigit))
                 return;
-            string table = string.IsNullOrEmpty(checkoutDatabaseName) ? "UnitDrawingHashes" : "[" + checkoutDatabaseName.Replace("]", "]]") + "].dbo.UnitDrawingHashes";
-            using (SqlCommand command = new SqlCommand("IF NOT EXISTS (SELECT 1 FROM " + table + " WHERE HashCode = @HashCode AND [Checksum] = @Checksum) INSERT INTO " + table + " (HashCode, [Checksum], DrawingPrimes, ClientVersionID) VALUES (@HashCode, @Checksum, @DrawingPrimes, @ClientVersionID)", connection))
+            using (SqlCommand command = new SqlCommand("IF NOT EXISTS (SELECT 1 FROM UnitDrawingHashes WHERE HashCode = @HashCode AND [Checksum] = @Checksum) INSERT INTO UnitDrawingHashes (HashCode, [Checksum], DrawingPrimes) VALUES (@HashCode, @Checksum, @DrawingPrimes)", connection))
             {
                 command.CommandTimeout = commandTimeout;
                 command.Parameters.AddWithValue("@HashCode", hashCode);
                 command.Parameters.AddWithValue("@Checksum", checkDigit);
                 command.Parameters.AddWithValue("@DrawingPrimes", Zip.ZipData(serializedDrawingPrimes));
-                command.Parameters.AddWithValue("@ClientVersionID", clientVersionID);
                 command.ExecuteNonQuery();
             }
         }
 
-        /// <summary>The version of the licence agreement the user accepted; 0 when none.</summary>
+        /// <summary>The version of the licence agreement the user accepted (Users.EULAVersion, as user management keeps it); 0 when none.</summary>
         public static int GetEULAAcceptedVersion(SqlConnection connection, Guid userID)
         {
-            using (SqlCommand command = new SqlCommand("SELECT EULAAcceptedVersion FROM Users WHERE UserID = @UserID", connection))
+            using (SqlCommand command = new SqlCommand("SELECT EULAVersion FROM Users WHERE UserID = @UserID", connection))
             {
                 command.Parameters.AddWithValue("@UserID", userID);
                 object version = command.ExecuteScalar();
@@ -187,7 +185,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         public static void UpdateEULAAcceptance(SqlConnection connection, Guid userID, int acceptedVersion)
         {
-            using (SqlCommand command = new SqlCommand("UPDATE Users SET EULAAcceptedVersion = @Version, EULAAcceptedDate = GETDATE() WHERE UserID = @UserID", connection))
+            using (SqlCommand command = new SqlCommand("UPDATE Users SET EULAVersion = @Version WHERE UserID = @UserID", connection))
             {
                 command.Parameters.AddWithValue("@Version", acceptedVersion);
                 command.Parameters.AddWithValue("@UserID", userID);
@@ -247,10 +245,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
             }
         }
 
-        /// <summary>How the quote's hash codes were made; the first version when the quote stores none.</summary>
+        /// <summary>How the quote's hash codes were made (Quotes2, where the quote save writes it); the first version when the quote stores none.</summary>
         public static QuoteHashCodeTypeVersion GetQuoteHashCodeTypeVersion(Guid quoteID, SqlConnection connection)
         {
-            using (SqlCommand command = new SqlCommand("SELECT HashCodeTypeVersion FROM Quotes WHERE QuoteID = @QuoteID", connection))
+            using (SqlCommand command = new SqlCommand("SELECT HashCodeTypeVersion FROM Quotes2 WHERE QuoteID = @QuoteID", connection))
             {
                 command.Parameters.AddWithValue("@QuoteID", quoteID);
                 object version = command.ExecuteScalar();
