@@ -246,13 +246,6 @@ namespace ParadigmPlus.Tests
             return quote.QuotationName != "Refused";
         }
 
-        /// <summary>The copy takes its source's header (the clone made through the quote's serialization has none).</summary>
-        public override DuringCopyQuoteBeforeUpdateResults DuringCopyQuoteBeforeUpdateWithOutput(DuringCopyQuoteBeforeUpdateParameters Param)
-        {
-            Param.Quote.QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = Param.OriginalQuote.QuoteHeader?.QuoteHeaderXML };
-            return base.DuringCopyQuoteBeforeUpdateWithOutput(Param);
-        }
-
         /// <summary>Before a copy's lines are updated its route code is reset, and the header is asked to be rebuilt (as 044's reset does).</summary>
         public override bool BeforeQuoteUpdatePK(BeforeAndAfterQuoteUpdatePKInfo param)
         {

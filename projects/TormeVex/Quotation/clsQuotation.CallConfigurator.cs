@@ -86,10 +86,21 @@ namespace TormeVex.Quotation
             return promotions;
         }
 
-        /// <summary>A copy of the quote through its serialization, with or without its lines.</summary>
+        /// <summary>
+        /// A copy of the quote through its serialization, with or without its lines, that keeps the
+        /// quote's own values (texts, numbers, dates, statuses, IDs), its extra fields, its header and
+        /// its preferences as copies of their own, and no other object of the quote. The quote's and
+        /// the lines' IDs stay (keepIDs is not read: the callers without lines need the quote's ID).
+        /// </summary>
         public clsQuotation SmartClone(bool includeLineItemMasters, bool keepIDs)
         {
             clsQuotation copy = new clsQuotation();
+            foreach (System.Reflection.PropertyInfo field in typeof(clsQuotation).GetProperties())
+                if (field.GetSetMethod() != null && (field.PropertyType == typeof(string) || field.PropertyType.IsValueType))
+                    field.SetValue(copy, field.GetValue(this, null), null);
+            copy.ExtraFields = (string[])ExtraFields?.Clone();
+            copy.QuoteHeader.QuoteHeaderXML = QuoteHeader?.QuoteHeaderXML;
+            copy.ConfiguratorPreferences = ConfiguratorPreferences?.CloneMe(true);
             copy.LoadSerialization(GetSerialization(includeLineItemMasters));
             return copy;
         }
