@@ -20,21 +20,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
             string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
             try
             {
-                // The brand of the in-domain tests; its version made incremental (not AWX), which takes a domain of its own.
-                typeof(CallConfiguratorTests).GetMethod("ConfiguratorOverABrand", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { folder, pkRoot });
-                clsDataAccess localData = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
-                ConfiguratorStruct version;
-                using (DbConnection connection = localData.GetDBConnection())
-                using (DbCommand command = connection.CreateCommand())
-                {
-                    command.CommandText = "SELECT ConfiguratorID FROM Configurators";
-                    version = localData.GetNewestVersion(new Guid((string)command.ExecuteScalar()));
-                }
-                version.IncrementalPKType = (int)IncrementalPKTypes.Incremental;
-                // The domain's base is the version's working folder, which holds its configurator as installed.
-                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WeltaRia.Client.dll"), Path.Combine(pkRoot, "WeltaRia.Client.dll"));
-
-                CallConfigurator callConfigurator = new CallConfigurator(version, null, localData, null, Guid.Empty, null, null);
+                CallConfigurator callConfigurator = ConfiguratorInItsOwnDomain(folder, pkRoot);
                 CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
                 Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
                 Assert.Contains("<wid Value=\"12\" />", parameters.LineItemMaster.UnitConfiguration);
@@ -49,6 +35,48 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 Directory.Delete(folder, true);
                 if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
             }
+        }
+
+        [Fact]
+        public void TheBOMTheConfiguratorWritesInItsOwnAppDomainComesBackOnTheLinesSerialization()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            try
+            {
+                CallConfigurator callConfigurator = ConfiguratorInItsOwnDomain(folder, pkRoot);
+                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
+                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
+                Guid unit = parameters.LineItemMaster.LineItems[0].LineItemID;
+                // The line crosses as its serialization, the configurator fills each item's BOMXML on it and the caller reads it back.
+                Assert.Equal("<MultiLevelBOM><LineItem ID=\"" + unit + "\"><Unit ID=\"" + unit + "\" /></LineItem></MultiLevelBOM>", callConfigurator.GenerateBOM(parameters.LineItemMaster));
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
+            }
+        }
+
+        /// <summary>The brand of the in-domain tests; its version made incremental (not AWX), which takes a domain of its own.</summary>
+        private static CallConfigurator ConfiguratorInItsOwnDomain(string folder, string pkRoot)
+        {
+            typeof(CallConfiguratorTests).GetMethod("ConfiguratorOverABrand", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { folder, pkRoot });
+            clsDataAccess localData = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
+            ConfiguratorStruct version;
+            using (DbConnection connection = localData.GetDBConnection())
+            using (DbCommand command = connection.CreateCommand())
+            {
+                command.CommandText = "UPDATE Versions SET IncrementalPKType = " + (int)IncrementalPKTypes.Incremental;
+                command.ExecuteNonQuery();
+                command.CommandText = "SELECT ConfiguratorID FROM Configurators";
+                version = localData.GetNewestVersion(new Guid((string)command.ExecuteScalar()));
+            }
+            // The domain's base is the version's working folder, which holds its configurator as installed.
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WeltaRia.Client.dll"), Path.Combine(pkRoot, "WeltaRia.Client.dll"));
+            return new CallConfigurator(version, null, localData, null, Guid.Empty, null, null);
         }
     }
 }

@@ -181,6 +181,34 @@ namespace ZALDETIA.CallOldParadigm.Tests
         }
 
         [Fact]
+        public void AQuickCodeOfTheBrandsQuickCodeTableMakesItsWindowSetsLine()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            try
+            {
+                CallConfigurator callConfigurator = ConfiguratorOverABrand(folder, pkRoot);
+                // The brand database's quick codes: none of the standards, one of its QuickCode table (WeltaRia.Data's Standard).
+                Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "PK101", "ParadigmPlus.db3")),
+                    "CREATE TABLE WindowsetStandards (standardid text, quickcode text, WSID int)",
+                    "CREATE TABLE WindowsetStandards2 (standardid text, quickcode text, WSID int, Height real, Width real, numberwide int)",
+                    "CREATE TABLE QuickCode (id text, code text, stopatlayout int, Windowsetid int, numberwide int)",
+                    "INSERT INTO QuickCode VALUES ('" + Guid.NewGuid() + "', 'DH1', 0, 7, 1)");
+                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), QuickCode = "DH1" };
+                Assert.True(callConfigurator.NewLineItemMasterFromQuickCode(parameters), parameters.ErrorMessage);
+                Assert.Contains("<wsid Value=\"7\"", parameters.LineItemMaster.UnitConfiguration);
+                Assert.Equal("Double Hung, White", parameters.LineItemMaster.LineItems[0].Description);
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
+            }
+        }
+
+        [Fact]
         public void ALineGivenAnAnswerTheQuestionLacksIsMadeWithAWarning()
         {
             string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
