@@ -59,7 +59,7 @@ namespace TormeVex.Quotation
         public double CPCMarginPctPreference { get; set; }
         public DateTime? EffectiveDate { get; set; }
         public List<TormeVex.Quotation.clsLineItemMaster> LineItemMasterListToDelete { get; set; } = new List<TormeVex.Quotation.clsLineItemMaster>();
-        public string SpecialOrderAttachmentFileNameMulti { get; set; }
+        public string[] SpecialOrderAttachmentFileNameMulti { get; set; }
 
         public SpecialOrderWorkStatuses SpecialOrderWorkStatus { get; set; }
         public SiteMeasurementStatuses SiteMeasurementStatus { get; set; }

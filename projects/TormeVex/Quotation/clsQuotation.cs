@@ -1,6 +1,8 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
+using System.Globalization;
+using System.Reflection;
 using System.Xml;
 
 namespace TormeVex.Quotation
@@ -115,7 +117,7 @@ namespace TormeVex.Quotation
             return LineItemMasters.GetEnumerator();
         }
 
-        /// <summary>&lt;Quotation ...&gt; with a &lt;LineItemMaster&gt; per line and an &lt;Attachment&gt; per attachment.</summary>
+        /// <summary>&lt;Quotation ...&gt; with the quote's own values and its user as attributes, its header, a &lt;LineItemMaster&gt; per line and an &lt;Attachment&gt; per attachment.</summary>
         public string GetSerialization()
         {
             XmlDocument doc = new XmlDocument();
@@ -125,6 +127,16 @@ namespace TormeVex.Quotation
             quote.SetAttribute("ClientID", ClientID.ToString());
             quote.SetAttribute("ProjectID", ProjectID.ToString());
             quote.SetAttribute("ProjectName", ProjectName);
+            foreach (PropertyInfo field in ValueProperties())
+            {
+                object value = field.GetValue(this, null);
+                if (value != null)
+                    quote.SetAttribute(field.Name, value is DateTime ? XmlConvert.ToString((DateTime)value, XmlDateTimeSerializationMode.RoundtripKind) : Convert.ToString(value, CultureInfo.InvariantCulture));
+            }
+            quote.SetAttribute("UserID", PIT.gUserID.ToString());
+            quote.SetAttribute("MachineID", PIT.gMachineID.ToString());
+            if (QuoteHeader?.QuoteHeaderXML != null)
+                quote.AppendChild(doc.CreateElement("QuoteHeader")).InnerText = QuoteHeader.QuoteHeaderXML;
             foreach (clsLineItemMaster master in LineItemMasters)
             {
                 quote.AppendChild(master.Write(doc));
@@ -139,6 +151,18 @@ namespace TormeVex.Quotation
             return doc.OuterXml;
         }
 
+        /// <summary>The quote's own values (texts, numbers, dates, statuses, IDs) that its serialization carries as attributes.</summary>
+        private static IEnumerable<PropertyInfo> ValueProperties()
+        {
+            foreach (PropertyInfo field in typeof(clsQuotation).GetProperties())
+            {
+                Type type = field.PropertyType;
+                if (field.GetSetMethod() != null && field.GetIndexParameters().Length == 0 && (type == typeof(string) || type.IsPrimitive
+                    || type.IsEnum || type == typeof(Guid) || type == typeof(DateTime) || type == typeof(decimal)))
+                    yield return field;
+            }
+        }
+
         public void LoadSerialization(string serialization)
         {
             XmlDocument doc = new XmlDocument();
@@ -148,6 +172,16 @@ namespace TormeVex.Quotation
             ClientID = new Guid(quote.GetAttribute("ClientID"));
             ProjectID = int.Parse(quote.GetAttribute("ProjectID"));
             ProjectName = quote.GetAttribute("ProjectName");
+            foreach (PropertyInfo field in ValueProperties())
+                if (quote.HasAttribute(field.Name))
+                {
+                    Type type = field.PropertyType;
+                    string text = quote.GetAttribute(field.Name);
+                    field.SetValue(this, type == typeof(DateTime) ? XmlConvert.ToDateTime(text, XmlDateTimeSerializationMode.RoundtripKind) : type == typeof(Guid) ? new Guid(text)
+                        : type.IsEnum ? Enum.Parse(type, text) : Convert.ChangeType(text, type, CultureInfo.InvariantCulture), null);
+                }
+            if (quote.HasAttribute("UserID"))
+                PIT = new PersonalInfoTag { gUserID = new Guid(quote.GetAttribute("UserID")), gMachineID = new Guid(quote.GetAttribute("MachineID")) };
             LineItemMasters.Clear();
             QuoteAttachments.Clear();
             foreach (XmlElement child in quote.ChildNodes)
@@ -157,6 +191,10 @@ namespace TormeVex.Quotation
                     clsLineItemMaster master = new clsLineItemMaster();
                     master.Read(child);
                     LineItemMasters.Add(master);
+                }
+                else if (child.Name == "QuoteHeader")
+                {
+                    QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = child.InnerText };
                 }
                 else if (child.Name == "Attachment")
                 {
