@@ -28,7 +28,8 @@ Public Class WRAP1Tests
         Dim library As New RecordingLibrary
         Dim wrap As New WRAP1 With {.LibraryObject = library}
 
-        wrap.DrawMe()
+        ' The configurator draws a mulled group's wrapping through the model's AVSAWrapping.
+        CType(wrap, AVSAWrapping).DrawMe()
 
         Assert.Equal({"220 WindowDrawing.WrappingDrawMe"}, library.Calls)
         Assert.Same(wrap, library.Arguments(0)(0))

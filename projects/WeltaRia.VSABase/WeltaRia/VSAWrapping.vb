@@ -8,7 +8,7 @@ Namespace Global.WeltaRia
     Public Class VSAWrapping
         Inherits AVSAWrapping
 
-        Public Overridable Sub DrawMe()
+        Public Overrides Sub DrawMe()
         End Sub
 
         Public Overridable Sub QuestionChangeLogic(ByVal changedquestion As Question, ByVal origquestion As Question)
