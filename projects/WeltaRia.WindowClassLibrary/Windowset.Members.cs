@@ -82,7 +82,6 @@ namespace WeltaRia
         {
             return StandardID;
         }
-        public bool CustomMulling { get; set; }
         public override bool HideAlignedWithMull { get; set; }
         public bool HideCommonFrameMull { get; set; }
         public bool AutoCalculateWindowStartY { get { return bAutoCalculateWindowStartY; } set { bAutoCalculateWindowStartY = value; } }

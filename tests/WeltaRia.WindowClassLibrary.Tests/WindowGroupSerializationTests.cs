@@ -99,6 +99,20 @@ namespace WeltaRia.WindowClassLibrary.Tests
         }
 
         [Fact]
+        public void ASetsCustomMullingLoadsBackWhereTheGrillePatternsReadIt()
+        {
+            WindowGroup group = MakeGroup(out Windowset set, out Mull mull);
+            set.CustomMulling = true;
+            string xml = group.GetSerialization(false, false, 1, new PKSerializationParams());
+
+            WindowGroup loaded = new WindowGroup { LibraryObject = m_oLibrary, ParadigmPlusAppConfig = m_oConfig };
+            loaded.LoadSerialization(xml, false);
+
+            // GP25 and the rectangle pattern read it through the grille engine's AWindowset.
+            Assert.True(loaded.WindowSets[0].CustomMulling);
+        }
+
+        [Fact]
         public void MovingTheMullRecomputesTheWindowWidths()
         {
             WindowGroup group = MakeGroup(out Windowset set, out Mull mull);
