@@ -5,9 +5,6 @@ namespace WeltaRia
         /// <summary>The user's answer to the mull's mirror question.</summary>
         public MirrorMullTypes MirrorUserAnswer { get; set; }
 
-        /// <summary>How far another mull's value may stray from this one's and still count as the same value.</summary>
-        public float CompareValueTolerance { get; set; }
-
         /// <summary>Whether a width may be typed: the mull's question takes a number, not only its answers.</summary>
         public bool AllowsCustomValue
         {

@@ -70,6 +70,20 @@ namespace WeltaRia.BusinessLogic.Tests
         }
 
         [Fact]
+        public void MullValuesWithinTheLoadedToleranceCountAsOne()
+        {
+            Mull left = Mull(Size("30", 30f)), right = Mull(Size("30", 30f));
+            MullList mulls = new MullList { left, right };
+            MullHelper[] helpers = BusinessLogicMulls.CreateMullHelpers(mulls, null, GroupOf(left, right, out Windowset set));
+            right.Value = 30.005f;
+            // The unit's reader sets each mull's tolerance as a question's.
+            ((Question)left).CompareValueTolerance = 0.01f;
+
+            BusinessLogicMulls.GetCommonMullAnswers(mulls, out bool custom, out MullAnswer current, out float value, helpers);
+            Assert.Equal(30f, value);
+        }
+
+        [Fact]
         public void AMirroredMullGivesItsMirrorItsTypeAndValue()
         {
             Mull left = Mull(Size("2", 2f, MullTypes.Common), Size("1", 1f)), right = Mull(Size("1", 1f), Size("2", 2f, MullTypes.Common));
