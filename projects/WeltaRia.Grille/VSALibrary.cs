@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Reflection;
 
 namespace WeltaRia
@@ -40,7 +41,17 @@ namespace WeltaRia
             {
                 throw new TypeLoadException(ClassName);
             }
-            MethodInfo method = type.GetMethod(FunctionName);
+            MethodInfo method;
+            try
+            {
+                method = type.GetMethod(FunctionName);
+            }
+            catch (AmbiguousMatchException)
+            {
+                // A class's function of the name a base's hook also has (CSSharedFunctions' shared
+                // CustomMullValue beside VSAPKLibrary's): the one taking the arguments given.
+                method = type.GetMethods().FirstOrDefault(m => m.Name == FunctionName && m.GetParameters().Length == Parameters.Length);
+            }
             if (method == null)
             {
                 throw new MissingMethodException(ClassName, FunctionName);

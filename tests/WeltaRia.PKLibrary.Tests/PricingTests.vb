@@ -89,4 +89,15 @@ Public Class PricingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AMullsPriceIsAskedOfEachCustomerPricingLibraryThroughTheSharedFunctions()
+        Using database As New LocalDatabase()
+            Dim library As New VSALibrary With {.DataAccess = database.Open(), .PropertyBag = New System.Collections.Hashtable}
+            Dim common As New VSACommon With {.LibraryObject = library, .DataAccess = library.DataAccess}
+
+            ' As 267's CustomValue hands a mull's pricing point on; no 2021 library claims this name.
+            Assert.Equal(0.0F, CSng(library.RunPKLibraryClassFunction(200, "CSSharedFunctions", "CustomMullValue", "NoSuchMullPricing", common, New Mull)))
+        End Using
+    End Sub
+
 End Class
