@@ -339,8 +339,8 @@ Partial Public MustInherit Class LadderBasePattern
 
             If (type.LadderType = LadderType.NewEngland And temp = "Horizontal") _
               AndAlso glass.Count = 2 _
-              AndAlso glass.Item(0).DOStartY > glass.Item(1).DOStartY + glass.Item(1).DOHeight _
-              Or glass.Item(1).DOStartY > glass.Item(0).DOStartY + glass.Item(0).DOHeight Then
+              AndAlso (glass.Item(0).DOStartY > glass.Item(1).DOStartY + glass.Item(1).DOHeight _
+              Or glass.Item(1).DOStartY > glass.Item(0).DOStartY + glass.Item(0).DOHeight) Then
                 CntrVBar = 1
             End If
 

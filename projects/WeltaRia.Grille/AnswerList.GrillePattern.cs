@@ -2,10 +2,13 @@ namespace WeltaRia
 {
     public partial class AnswerList
     {
-        /// <summary>The answer at that place (the float form below would otherwise take an int from C#).</summary>
+        /// <summary>
+        /// The answer at that place, or null past either end, as the ladder pattern reads it (the float
+        /// form below would otherwise take an int from C#).
+        /// </summary>
         public new Answer this[int index]
         {
-            get { return base[index]; }
+            get { return index >= 0 && index < Count ? base[index] : null; }
             set { base[index] = value; }
         }
 

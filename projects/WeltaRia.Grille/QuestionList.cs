@@ -5,10 +5,13 @@ namespace WeltaRia
 {
     public partial class QuestionList : List<Question>, ICloneable
     {
-        /// <summary>The question with this back-end name, or null.</summary>
+        /// <summary>
+        /// The question with this back-end name in any case, or null: the pieces name one question
+        /// in several cases (the ladder pattern's "ladder Count" and "Ladder Count").
+        /// </summary>
         public Question this[string BackendName]
         {
-            get { return Find(question => question.BackendName == BackendName); }
+            get { return Find(question => string.Equals(question.BackendName, BackendName, StringComparison.OrdinalIgnoreCase)); }
         }
 
         /// <summary>A list of copies of the questions.</summary>
