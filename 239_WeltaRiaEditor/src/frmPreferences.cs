@@ -9,6 +9,7 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.ProductToolsBusinessLogic;
 using System.Data.SqlClient;
 using WeltaRiaEditor.ProductGroups;
+using ZALDETIA.ZalnoTix;
 
 namespace WeltaRiaEditor
 {

@@ -526,7 +526,7 @@ namespace WeltaRiaEditor
         private void mnuEditRulesForRuleType_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuExit_Click(object sender, EventArgs e) { Close(); }
         private void mnuGCXml_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuGlobalChanges_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuGlobalChanges_Click(object sender, EventArgs e) { ShowPreferences(false); }
         private void mnuImageViewer_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuItmMoveAttrToWSIDToWID_Click(object sender, EventArgs e) { OpenPopulateWSIDToWID(); }
         private void mnuItmProductGroups_Click(object sender, EventArgs e) { ShowScreen(() => new FormMaintainProductGroups(AppObject)); }
@@ -541,7 +541,13 @@ namespace WeltaRiaEditor
                 ScreenNotAvailable(sender);
         }
         private void mnuPKBrandToPartsMapping_Click(object sender, EventArgs e) { ShowScreen(() => new PartBrandMappingForm(AppObject)); }
-        private void mnuPreferences_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuPreferences_Click(object sender, EventArgs e) { ShowPreferences(true); }
+
+        /// <summary>239's preference screen, for the preferences or the global changes; every brand is allowed unless the user's brands filter them.</summary>
+        private void ShowPreferences(bool preferences)
+        {
+            ShowScreen(() => new frmPreferences(preferences, AppObject, !(m_oConfig.EnableBrands && m_oConfig.EnableBrandFiltering)));
+        }
         private void mnuPreferencesXml_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuPricingProfilesManagement_Click(object sender, EventArgs e) { ShowScreen(() => new FormPricingProfileManagement(AppObject)); }
         private void mnuRunConformanceRules_Click(object sender, EventArgs e)

@@ -101,6 +101,8 @@ namespace WeltaRiaEditor.Program.Tests
             Assert.Equal(new[] { NoCatalog }, Click(form, "mnuStackingBreakout"));
             // So do the quick codes, as they open.
             Assert.Equal(new[] { NoCatalog }, Click(form, "menuItemQuickCodes"));
+            // And the preference screen its preference XML.
+            Assert.Equal(new[] { NoCatalog }, Click(form, "mnuPreferences"));
             Assert.False(form.IsDisposed);
             form.Close();
         }
@@ -109,7 +111,7 @@ namespace WeltaRiaEditor.Program.Tests
         public void AMenuItemWhoseScreenNoPartHoldsSaysSoOnce()
         {
             FormMain form = Open(out _);
-            Assert.Equal(new[] { "The screen \"Preferences\" is not available." }, Click(form, "mnuPreferences"));
+            Assert.Equal(new[] { "The screen \"Preferences Xml\" is not available." }, Click(form, "mnuPreferencesXml"));
             form.Close();
         }
 

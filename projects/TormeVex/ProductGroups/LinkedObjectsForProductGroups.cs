@@ -156,5 +156,10 @@ namespace TormeVex.ProductGroups
         AttributeValue,
         WrapQuestionLaneProducts,
         Tree = TreeNode,
+        WindowAnswer = Answer,
+        ApplicationAnswer = GrilleAppAnswer,
+        PatternAnswer = GrillePatternAnswer,
+        TypeApplication = GrilleApp,
+        PatternApplication = GrillePattern,
     }
 }

@@ -5,7 +5,7 @@ using System.Windows.Forms;
 using System.Data;
 using System.Data.SqlClient;
 using TormeVex;
-using ZALDETIA.ZalnoTix.ProductGroups;
+using WeltaRiaEditor.ProductGroups;
 
 namespace ZALDETIA.ZalnoTix
 {

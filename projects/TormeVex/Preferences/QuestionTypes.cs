@@ -172,5 +172,7 @@ namespace WeltaRia
         dropdown = DropDown,
         multiple_choice = MultipleChoice,
         single_choice = SingleChoice,
+        Text = TEXT,
+        YN = Yes_No,
     }
 }

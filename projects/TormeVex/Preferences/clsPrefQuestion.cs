@@ -1,5 +1,3 @@
-using System.Collections.Generic;
-
 namespace WeltaRia
 {
     /// <summary>A question of a preference.</summary>
@@ -10,11 +8,17 @@ namespace WeltaRia
 
         public string Name { get; set; }
 
-        public List<clsPrefAnswer> Answers { get; } = new List<clsPrefAnswer>();
+        public clsPrefAnswerList Answers { get; } = new clsPrefAnswerList();
 
         public void AddAnswer(clsPrefAnswer answer)
         {
             Answers.Add(answer);
+        }
+
+        /// <summary>The questions dialog lists the questions by name.</summary>
+        public override string ToString()
+        {
+            return Name;
         }
     }
 }

@@ -1,5 +1,3 @@
-using System.Collections.Generic;
-
 namespace WeltaRia.Data
 {
     /// <summary>A group of preferences.</summary>
@@ -14,6 +12,6 @@ namespace WeltaRia.Data
 
 
 
-        public List<clsPrefHeader> Headers { get; } = new List<clsPrefHeader>();
+        public WeltaRia.clsPrefHeaderList Headers { get; set; } = new WeltaRia.clsPrefHeaderList();
     }
 }

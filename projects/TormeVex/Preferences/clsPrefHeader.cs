@@ -8,11 +8,17 @@ namespace WeltaRia
 
         public string Name { get; set; }
 
-        public List<clsPrefQuestion> Questions { get; } = new List<clsPrefQuestion>();
+        public List<clsPrefQuestion> Questions { get; set; } = new List<clsPrefQuestion>();
 
         public void AddQuestion(clsPrefQuestion question)
         {
             Questions.Add(question);
+        }
+
+        /// <summary>The preference screen's header list shows the headers by name.</summary>
+        public override string ToString()
+        {
+            return Name;
         }
     }
 }
