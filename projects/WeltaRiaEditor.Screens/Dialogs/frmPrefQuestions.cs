@@ -8,7 +8,7 @@ namespace WeltaRiaEditor
     /// <summary>
     /// The questions of a preference header (239's frmPreferences, Questions): the header's questions,
     /// added by name and type, removed, and their answers chosen in 239's frmPrefAnswers over the
-    /// catalog connection (every answer of the catalog; the group's brand is kept as handed). OK hands
+    /// catalog of the group's brand, else the main catalog (every answer of the catalog, as no question ID is handed). OK hands
     /// the edited list back as Questions.
     /// </summary>
     public class frmPrefQuestions : Form
@@ -92,7 +92,8 @@ namespace WeltaRiaEditor
             clsPrefQuestion question = lstQuestions.SelectedItem as clsPrefQuestion;
             if (question == null)
                 return;
-            using (var connection = m_AO.GetOpenCPConnection())
+            // The group's brand's catalog, else the main catalog.
+            using (var connection = m_iBrandID > 0 ? new System.Data.SqlClient.SqlConnection(m_AO.Brands.Find(m_iBrandID).SqlConnectionString) : m_AO.GetOpenMainPPConnection())
             using (var answers = new frmPrefAnswers(question.Answers, connection, question.Name, question.QuestionType, m_bPreferences, m_AO.Config.UseProductGroupDates, Guid.Empty))
             {
                 answers.ShowDialog(this);
