@@ -231,6 +231,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
             resources.ApplyResources(this.cbxAutoSort, "cbxAutoSort");
             this.cbxAutoSort.Name = "cbxAutoSort";
             this.cbxAutoSort.UseVisualStyleBackColor = true;
+            this.cbxAutoSort.CheckedChanged += new System.EventHandler(this.cbxAutoSort_CheckedChanged);
             // 
             // pnlImportingStatus
             // 

@@ -89,5 +89,16 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
             string empty = WriteDXF("0\nSECTION\n2\nENTITIES\n0\nENDSEC\n0\nEOF\n");
             Assert.Empty(Assert.Single(Import(null, empty).ImportedModels).LoadedComponents);
         }
+
+        [Fact]
+        public void TurningAutoSortOffRaisesAutoSortChanged()
+        {
+            var control = new DXFImportControl();
+            int raised = 0;
+            control.AutoSortChanged += (s, e) => raised++;
+            CheckBox autoSort = Find<CheckBox>(control, "cbxAutoSort");
+            autoSort.Checked = !autoSort.Checked;
+            Assert.Equal(1, raised);
+        }
     }
 }
