@@ -3474,7 +3474,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                                 if (SourceRuleDef.ActionInformation.RuleLookup.Columns.Where(c => c.SRQ.GroupName == GroupName && c.SRQ.QuestionName == QuestionName).Count() == 0)
                                 {
                                     retVal = false;
-                                    errors.Add(String.Format(Strings.ColumnNotFoundInLookupTable, QuestionName));
+                                    errors.Add(String.Format(Strings.ColumnNotFoundInLookupTable, QuestionName, SourceRuleDef.ActionInformation.RuleLookup.ID));
                                 }
 
                             }
@@ -3980,9 +3980,9 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                         else
                         {
                             if (sourceRuleDef.Disabled || disabledParent)
-                                warningMessage.AppendFormat(Strings.WarningReportHeaderForDisabledRule, sourceRuleDef.RuleID);
+                                warningMessage.AppendFormat(Strings.WarningReportHeaderForDisabledRule, sourceRuleDef.RuleID, sourceRuleDef.Description);
                             else
-                                warningMessage.AppendFormat(Strings.WarningReportHeaderForActiveRule, sourceRuleDef.RuleID);
+                                warningMessage.AppendFormat(Strings.WarningReportHeaderForActiveRule, sourceRuleDef.RuleID, sourceRuleDef.Description);
                         }
 
                         warningMessage.AppendLine();
@@ -3999,7 +3999,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                         if (sourceRuleDef.IsGroup)
                             errorMessage.AppendFormat(Strings.ErrorReportHeaderForGroup, sourceRuleDef.RuleID, sourceRuleDef.GroupName);
                         else
-                            errorMessage.AppendFormat(Strings.ErrorReportHeaderForRule, sourceRuleDef.RuleID);
+                            errorMessage.AppendFormat(Strings.ErrorReportHeaderForRule, sourceRuleDef.RuleID, sourceRuleDef.Description);
 
                         errorMessage.AppendLine();
                         errorMessage.AppendLine(ruleReport);

@@ -119,7 +119,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore {
                 if (rule.IsGroup) {
                     details.AppendFormat(Strings.RuleGroupModified, rule.RuleID, originalGroupName);
                     if (originalGroupName != rule.GroupName) {
-                        details.AppendLine().AppendFormat(Strings.RuleGroupRenamed, rule.GroupName);
+                        details.AppendLine().AppendFormat(Strings.RuleGroupRenamed, originalGroupName, rule.GroupName);
                     }
                 }
                 else {

@@ -17,7 +17,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
             "<Rows>{1}</Rows></PKLookupTable></PKLookupTables>";
 
         /// <summary>The editor's data access as the import sees it: each call is kept; a new table's group and ID come back as the database gives them.</summary>
-        private class RecordingDataAccess : RealProxy
+        internal class RecordingDataAccess : RealProxy
         {
             public readonly List<IMethodCallMessage> Calls = new List<IMethodCallMessage>();
             public readonly HashSet<string> UsedNames = new HashSet<string>();

@@ -28,5 +28,36 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
             Assert.False(valid);
             Assert.Equal(new[] { "The rule has a null condition.  A condition should be added" }, errors);
         }
+
+        [Fact]
+        public void TheErrorReportNamesARuleByItsDescriptionAndALookupTableMissingTheTargetQuestionByItsID()
+        {
+            RuleDefinition rule = RuleDefinition.ReturnNewBlankRule(SimpleRuleTypes.Pricing);
+            rule.RuleID = 7;
+            rule.Description = "Frame adder";
+            var report = new CoreRoutines.ErrorReport();
+            CoreRoutines.GenerateErrorReport(new[] { rule }, report, false, new CoreRoutines.RuleValidationDataAccessWrapper(null));
+            Assert.StartsWith("Error incountered while trying to make call to 7 for rule with name Frame adder", report.ErrorMessage.ToString());
+
+            RuleDefinition answerRule = RuleDefinition.ReturnNewBlankRule(SimpleRuleTypes.WindowAnswersDisplayPropertyOverride);
+            answerRule.ConditionInformation = new SimpleRule { ConditionTarget = ConditionTargetType.Unit, AndedRules = new SimpleRuleList() };
+            answerRule.ActionInformation.TargetQuestion = new SimpleRuleQuestion { GroupName = "Main", QuestionName = "Color", QuestionID = System.Guid.NewGuid() };
+            answerRule.ActionInformation.RuleLookup = new RuleLookup { ID = 9 };
+            string[] errors;
+            CoreRoutines.IsRuleValid(answerRule, out errors, new CoreRoutines.RuleValidationDataAccessWrapper(null));
+            Assert.Contains("Column with id Color not found in lookup table with id 9", errors);
+        }
+
+        [Fact]
+        public void ARenamedRuleGroupIsLoggedWithItsOldAndNewNames()
+        {
+            var dataAccess = new LookupTableImportTests.RecordingDataAccess();
+            var changeControl = new PKChangeControl(1, System.Guid.NewGuid(), "ann", (Data.IEditorDataAccess)dataAccess.GetTransparentProxy());
+            RuleDefinition group = RuleDefinition.ReturnNewBlankRule(SimpleRuleTypes.Pricing);
+            group.IsGroup = true;
+            group.GroupName = "Doors";
+            changeControl.SaveRuleModifiedChange("", "Windows", group, 0, "");
+            Assert.Contains("Rule group renamed from Windows to Doors", (string)dataAccess.Arg("SaveChangeControlChange", 5));
+        }
     }
 }
