@@ -14,5 +14,15 @@ namespace WeltaRiaEditor.ProductGroups.Tests
 
             Assert.Equal("<GlobalChangesSeries><SeriesList><Series><Name>S1</Name></Series></SeriesList></GlobalChangesSeries>\n", updated);
         }
+
+        [Fact]
+        public void AnInvalidDocumentIsReportedAndKeptAsItWas()
+        {
+            string updated = null;
+            string said = MessageBoxCloser.Run(() => updated = new ProductGroupHelper().UpdateGlobalChangesSeriesXML("<GlobalChangesSeries>", null));
+
+            Assert.Equal("<GlobalChangesSeries>", updated);
+            Assert.Equal("The format of the xml is invalid. Please correct before trying to add Product Group information.", said);
+        }
     }
 }
