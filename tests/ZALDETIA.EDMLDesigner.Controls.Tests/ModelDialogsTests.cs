@@ -4,6 +4,7 @@ using System.Reflection;
 using System.Windows.Forms;
 using ZALDETIA.EDMLCore;
 using ZALDETIA.EDMLCore.Elements.Component.LineComponent;
+using ZALDETIA.EDMLCore.Elements.ConnectionPoint;
 using ZALDETIA.EDMLCore.Elements.Model;
 using ZALDETIA.EDMLCore.Elements.Property;
 using ZALDETIA.EDMLCore.Elements.Value;
@@ -107,6 +108,25 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
             Assert.Equal(2, child.ModelBackendID);
             Assert.Equal("JambModel", child.ChildID);
             form.Dispose();
+        }
+
+        [Fact]
+        public void AModelIsShownWithItsComponentsAndConnectionPointsAndAsAComplexModelsChild()
+        {
+            var model = new SimpleModel { ID = "Sash" };
+            var line = new StartPointEndPointLineComponent { ID = "Line 1" };
+            model.Components.Add(line);
+            model.ConnectionPoints.Add(new GenericConnectionPoint("Hinge", new ZALDETIA.EDMLCore.Elements.Point.TwoDimensionalPoint()));
+
+            var control = new ModelControl { SourceModel = model };
+
+            Assert.Equal("Sash", Find<TextBox>(control, "tbxID").Text);
+            Assert.Equal(new object[] { line }, Find<ListBox>(control, "lbComponents").Items.Cast<object>());
+            Assert.Equal("Hinge", Find<ConnectionPointListControl>(control, "oConnectionPointList").Controls.Find("lblID", true).Single().Text);
+
+            var children = new ComplexModelChildModelDetailItemListControl();
+            children.SourceItems.Add(new ComplexModelChildModelDetail { ChildID = "Left", Model = model });
+            Assert.Equal("Sash", children.Controls.Find("lblModelID", true).Single().Text);
         }
     }
 }
