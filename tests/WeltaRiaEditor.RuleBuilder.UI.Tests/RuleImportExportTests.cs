@@ -68,6 +68,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
             string failure = manager.ExportRules(nodes, file);
 
             Assert.True(failure == null, failure);
+            Assert.Equal("Rule11", RuleImportExportManager.GetDefaultExportFileName(nodes));
 
             string xml = File.ReadAllText(file);
             Assert.Contains("Sill", xml);
