@@ -17,6 +17,18 @@ namespace WeltaRia
         public string SerializedNomenclaturePKTestData { get; set; }
         public string OutputQASnapshotSerialized { get; set; }
         public System.Collections.Generic.HashSet<TormeVex.PKTestingQAError> OutputQADifferences { get; set; }
+
+        /// <summary>The differences as text, so that they come back with the rest from a configurator in its own AppDomain (the PK test harness reads them).</summary>
+        public string OutputQADifferencesSerialized
+        {
+            get { return OutputQADifferences == null ? null : TormeVex.ModelData.ToXml(new System.Collections.Generic.List<TormeVex.PKTestingQAError>(OutputQADifferences)); }
+            set
+            {
+                var differences = new System.Collections.Generic.List<TormeVex.PKTestingQAError>();
+                TormeVex.ModelData.FromXml(differences, value);
+                OutputQADifferences = string.IsNullOrEmpty(value) ? null : new System.Collections.Generic.HashSet<TormeVex.PKTestingQAError>(differences);
+            }
+        }
         public string SerializedConformanceRuleResults { get; set; }
 
         public UpdateProductKnowledgeParams()
