@@ -530,7 +530,7 @@ namespace WeltaRiaEditor
         private void mnuImageViewer_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuItmMoveAttrToWSIDToWID_Click(object sender, EventArgs e) { OpenPopulateWSIDToWID(); }
         private void mnuItmProductGroups_Click(object sender, EventArgs e) { ShowScreen(() => new FormMaintainProductGroups(AppObject)); }
-        private void mnuLooksSetup_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuLooksSetup_Click(object sender, EventArgs e) { ShowScreen(() => new frmLooksSetup(AppObject)); }
         private void mnuNFRCMenu_Click(object sender, EventArgs e)
         {
             if (sender == mnuNFRCConfiguration)

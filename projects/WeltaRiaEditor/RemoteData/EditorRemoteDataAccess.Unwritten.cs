@@ -299,11 +299,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<Looks> GetAllLooks()
-        {
-            throw new NotImplementedException();
-        }
-
         public List<NFRCGroup2> GetAllNFRCGroups()
         {
             throw new NotImplementedException();
@@ -355,11 +350,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public List<AvailableStepQuestion> GetAvailableStepQuestions()
-        {
-            throw new NotImplementedException();
-        }
-
-        public int GetBaseLooksCount()
         {
             throw new NotImplementedException();
         }
@@ -479,22 +469,7 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<LooksToBaseLooks> GetLooksToBaseLooksByLookID(int lookID)
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<LooksToRatios> GetLooksToRatiosByLookID(int lookID)
-        {
-            throw new NotImplementedException();
-        }
-
         public List<LooksToRatios> GetLooksToRatiosByRatioID(int ratioID)
-        {
-            throw new NotImplementedException();
-        }
-
-        public int GetMaxLayoutAnswersOrderUseOrder()
         {
             throw new NotImplementedException();
         }
@@ -560,11 +535,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public List<RuleLookupColumn> GetRangeAndDimRuleLookupsByUseType(RuleLookupUseTypes useType, int priceBookId)
-        {
-            throw new NotImplementedException();
-        }
-
-        public int GetRatioCount()
         {
             throw new NotImplementedException();
         }
@@ -709,11 +679,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public bool SaveLooks(Looks looks, List<Ratios> ratioList, List<LooksToBaseLooks> baseLookList, LayoutAnswers layoutAnswers)
-        {
-            throw new NotImplementedException();
-        }
-
         public void SaveMullOptionsForMullValue(Guid mullValueID, List<int> mullOptionIDs)
         {
             throw new NotImplementedException();
@@ -790,11 +755,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public void UpdateLayoutAnwerOrder(int selectLooks, int upOrDownLookID)
-        {
-            throw new NotImplementedException();
-        }
-
-        public bool UpdateLooks(Looks looks, List<Ratios> ratioList, List<LooksToBaseLooks> baseLookList, LayoutAnswers layoutAnswers)
         {
             throw new NotImplementedException();
         }
