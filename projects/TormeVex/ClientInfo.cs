@@ -34,11 +34,19 @@ namespace TormeVex
         public void GetSerialization(XmlWriter myXmlTextWriter)
         {
             myXmlTextWriter.WriteStartElement("clientinfo");
+            new BaseSerialization().GetSerialization(myXmlTextWriter, GetType(), this, GetType().GetProperties());
+            if (Groupings != null)
+                myXmlTextWriter.WriteRaw(ModelData.ToXml(Groupings));
             myXmlTextWriter.WriteEndElement();
         }
 
+        /// <summary>Reads a clientinfo element GetSerialization wrote: its simple members and groupings.</summary>
         public void LoadSerialization(XmlNode RootNode)
         {
+            new BaseSerialization().LoadSerialization(RootNode.OuterXml, GetType(), this, GetType().GetProperties());
+            XmlNode groupings = RootNode.SelectSingleNode("ArrayOfClientGrouping");
+            if (groupings != null)
+                ModelData.FromXml(Groupings = new ClientGroupingList(), groupings.OuterXml);
         }
     }
 }

@@ -6,9 +6,28 @@ namespace TormeVex
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class ClientsStruct
     {
+        /// <summary>Reads what GetSerialization wrote: an attribute per member, and the BrandDiscounts child.</summary>
         public void LoadSerialization(string xml)
         {
-            ModelData.FromXml(this, xml);
+            System.Xml.XmlDocument doc = new System.Xml.XmlDocument();
+            doc.LoadXml(xml);
+            System.Xml.XmlElement root = doc.DocumentElement;
+            foreach (System.Reflection.MemberInfo member in SerializedMembers())
+            {
+                if (!root.HasAttribute(member.Name))
+                    continue;
+                string text = root.GetAttribute(member.Name);
+                Type type = member is System.Reflection.FieldInfo field ? field.FieldType : ((System.Reflection.PropertyInfo)member).PropertyType;
+                object value = type == typeof(Guid) ? new Guid(text) : type.IsEnum ? Enum.Parse(type, text)
+                    : Convert.ChangeType(text, type, System.Globalization.CultureInfo.InvariantCulture);
+                if (member is System.Reflection.FieldInfo writable)
+                    writable.SetValue(this, value);
+                else
+                    ((System.Reflection.PropertyInfo)member).SetValue(this, value, null);
+            }
+            System.Xml.XmlNode discounts = root.SelectSingleNode("BrandDiscounts");
+            if (discounts != null)
+                ShipBrandDiscounts.LoadSerialization(discounts.OuterXml);
         }
 
         public NameValue.DiscountCodeList DiscountCodes { get; set; }

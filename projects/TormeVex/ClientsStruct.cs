@@ -40,12 +40,12 @@ namespace TormeVex
             System.Xml.XmlDocument doc = new System.Xml.XmlDocument();
             System.Xml.XmlElement root = doc.CreateElement("ClientsStruct");
             doc.AppendChild(root);
-            foreach (System.Reflection.FieldInfo field in GetType().GetFields())
+            foreach (System.Reflection.MemberInfo member in SerializedMembers())
             {
-                object value = field.GetValue(this);
-                if (value != null && !(value is BrandDiscountList))
+                object value = member is System.Reflection.FieldInfo field ? field.GetValue(this) : ((System.Reflection.PropertyInfo)member).GetValue(this, null);
+                if (value != null)
                 {
-                    root.SetAttribute(field.Name, Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture));
+                    root.SetAttribute(member.Name, Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture));
                 }
             }
             System.Xml.XmlElement discounts = doc.CreateElement("BrandDiscounts");
@@ -58,6 +58,18 @@ namespace TormeVex
                 discounts.AppendChild(element);
             }
             return doc.OuterXml;
+        }
+
+        /// <summary>The fields and read-write properties of a simple type (text, numbers, flags, Guids, dates, enums) the XML holds.</summary>
+        private System.Collections.Generic.IEnumerable<System.Reflection.MemberInfo> SerializedMembers()
+        {
+            foreach (System.Reflection.MemberInfo member in GetType().GetMembers())
+            {
+                Type type = member is System.Reflection.FieldInfo field ? field.FieldType
+                    : member is System.Reflection.PropertyInfo property && property.CanWrite && property.GetIndexParameters().Length == 0 ? property.PropertyType : null;
+                if (type != null && (type == typeof(Guid) || (typeof(IConvertible).IsAssignableFrom(type) && type != typeof(object))))
+                    yield return member;
+            }
         }
     }
 }

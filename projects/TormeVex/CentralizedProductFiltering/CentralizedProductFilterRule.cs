@@ -7,6 +7,8 @@ namespace TormeVex.CentralizedProductFiltering
         public List<System.Guid> ClientGroupingIds { get; set; }
         public List<System.Guid> ClientIds { get; set; }
 
+        /// <summary>Saved with the rule by the admin; left out of the XML (its enum names no members, which XmlSerializer cannot write).</summary>
+        [System.Xml.Serialization.XmlIgnore]
         public CentralizedProductFilteringActions ActionType { get; set; }
 
 

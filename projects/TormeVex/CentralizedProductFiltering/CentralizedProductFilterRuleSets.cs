@@ -19,7 +19,5 @@ namespace TormeVex.CentralizedProductFiltering
             }
         }
 
-        public List<TormeVex.CentralizedProductFiltering.CentralizedProductFilterRuleSet> Values { get; set; }
-
     }
 }

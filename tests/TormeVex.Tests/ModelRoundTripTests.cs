@@ -1,0 +1,54 @@
+using System;
+using System.Collections.Generic;
+using TormeVex.CentralizedProductFiltering;
+using Xunit;
+
+namespace TormeVex.Tests
+{
+    /// <summary>Values the callers hand across as text and read back on the other side.</summary>
+    public class ModelRoundTripTests
+    {
+        private static readonly Guid Id1 = new Guid("11111111-1111-1111-1111-111111111111");
+
+        [Fact]
+        public void ConfiguratorInfo_CarriesTheClientToTheConfigurator()
+        {
+            var client = new ClientInfo { ClientID = Id1, ClientName = "Harbor Homes", TaxID = "T-9", Groupings = new ClientGroupingList { new ClientGrouping { ClientGroupingID = Id1, IntegrationID = "WEST" } } };
+            var loaded = new ConfiguratorInfoByPKVendor();
+            loaded.LoadSerialization(new ConfiguratorInfoByPKVendor(client, null, null, null).GetSerialization());
+
+            Assert.Equal(Id1, loaded.ClientInfo.ClientID);
+            Assert.Equal("Harbor Homes", loaded.ClientInfo.ClientName);
+            Assert.Equal("T-9", loaded.ClientInfo.TaxID);
+            Assert.Equal("WEST", Assert.Single(loaded.ClientInfo.Groupings).IntegrationID);
+        }
+
+        [Fact]
+        public void QuoteContact_ReadsBackWhatItWrote()
+        {
+            var contact = new ClientsStruct { ClientID = Id1, ShipName = "Lee", ShipDiscount = 2.5f, BillingSameAsShipping = true, JobAddress = "1 Dock Rd", CustAccountID = 7 };
+            contact.ShipBrandDiscounts["Acme"] = 4f;
+            var loaded = new ClientsStruct();
+            loaded.LoadSerialization(contact.GetSerialization());
+
+            Assert.Equal(Id1, loaded.ClientID);
+            Assert.Equal("Lee", loaded.ShipName);
+            Assert.Equal(2.5f, loaded.ShipDiscount);
+            Assert.True(loaded.BillingSameAsShipping);
+            Assert.Equal("1 Dock Rd", loaded.JobAddress);
+            Assert.Equal(7, loaded.CustAccountID);
+            Assert.Equal(4f, loaded.ShipBrandDiscounts["Acme"]);
+        }
+
+        [Fact]
+        public void FilterRuleSets_AsTheConfiguratorLoadsThem_IndexTheirRules()
+        {
+            var sets = new CentralizedProductFilterRuleSets { { 3, new CentralizedProductFilterRuleSet { new CentralizedProductFilterRule { RuleID = 42, ClientIds = new List<Guid>(), ClientGroupingIds = new List<Guid>() } } } };
+            var loaded = new CentralizedProductFilterRuleSets();
+            loaded.LoadSerialization(sets.GetSerialization());
+            loaded.BuildFilterRulesHashTable();
+
+            Assert.Equal(42, loaded.RulesByID[42].RuleID);
+        }
+    }
+}
