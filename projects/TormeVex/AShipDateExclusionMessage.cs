@@ -4,6 +4,8 @@ namespace TormeVex
 {
     public class AShipDateExclusionMessage
     {
+        /// <summary>Set from the row by CreateShipDateExclusionMessage; not in the XML (its enum names no members, which XmlSerializer refuses).</summary>
+        [System.Xml.Serialization.XmlIgnore]
         public ShipDateExclusionTypes ExclusionType { get; set; }
         public List<Guid> LineItemIDs { get; set; } = new List<Guid>();
 

@@ -28,7 +28,8 @@ namespace TormeVex
             return xml.ToString();
         }
 
-        /// <summary>Reads XML that ToXml wrote into the target; an empty text leaves it as it is.</summary>
+        /// <summary>Reads XML that ToXml wrote into the target; an empty text leaves it as it is, and so
+        /// does the XML of an object each property it doesn't hold (one the caller set before loading keeps its value).</summary>
         public static void FromXml(object target, string xml)
         {
             if (string.IsNullOrEmpty(xml))
@@ -45,9 +46,12 @@ namespace TormeVex
                     list.Add(item);
                 return;
             }
+            XmlDocument doc = new XmlDocument();
+            doc.LoadXml(xml);
             foreach (PropertyInfo property in target.GetType().GetProperties(BindingFlags.Public | BindingFlags.Instance))
             {
-                if (property.CanRead && property.CanWrite && property.GetIndexParameters().Length == 0)
+                if (property.CanRead && property.CanWrite && property.GetIndexParameters().Length == 0
+                    && (target is IEnumerable || doc.DocumentElement[property.Name] != null || doc.DocumentElement.HasAttribute(property.Name)))
                     property.SetValue(target, property.GetValue(loaded));
             }
         }

@@ -15,7 +15,10 @@ namespace TormeVex
             writer.WriteEndElement();
         }
 
+        // Written as attributes above; their enums name no members, which XmlSerializer refuses.
+        [System.Xml.Serialization.XmlIgnore]
         public QuoteDiscountPriceLevel PriceLevel { get; set; }
+        [System.Xml.Serialization.XmlIgnore]
         public QuoteDiscountValueType ValueType { get; set; }
 
 

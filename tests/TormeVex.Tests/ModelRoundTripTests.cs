@@ -41,6 +41,43 @@ namespace TormeVex.Tests
         }
 
         [Fact]
+        public void ABTestCodes_CrossToTheConfiguratorAndBack()
+        {
+            var codes = new ABTestCodeCollection();
+            codes.AddTestCode("NEWGRID", "SHOW", (ABTestGroup)2, ABTestGroupReason.Copied);
+            var merged = new ABTestCodeCollection();
+            merged.Merge(codes.GetBinarySerialization());
+
+            ABTestCode code = Assert.Single(merged);
+            Assert.Equal("SHOW", code.ActionCode);
+            Assert.Equal((ABTestGroup)2, code.TestGroup);
+            Assert.Equal(ABTestGroupReason.Copied, code.Reason);
+        }
+
+        [Fact]
+        public void ShipDateMessage_ExtendedXmlKeepsTheRowsTypeAndID()
+        {
+            AShipDateExclusionMessage message = ShipDateExclusionsStatic.CreateShipDateExclusionMessage((ShipDateExclusionTypes)2);
+            message.ID = 5;
+            message.LoadExtendedSerialization("<AShipDateExclusionMessage><LineItemIDs><guid>" + Id1 + "</guid></LineItemIDs></AShipDateExclusionMessage>");
+
+            Assert.Equal(5, message.ID);
+            Assert.Equal((ShipDateExclusionTypes)2, message.ExclusionType);
+            Assert.Equal(Id1, Assert.Single(message.LineItemIDs));
+        }
+
+        [Fact]
+        public void QuoteDiscount_HistoryEntryWritesItsValues()
+        {
+            var xml = new System.Text.StringBuilder();
+            using (var writer = System.Xml.XmlWriter.Create(xml, XmlSettingHelper.GetSettings()))
+                new QuoteDiscount { Name = "Spring", ID = 4, Value = 10m, PriceLevel = (QuoteDiscountPriceLevel)1 }.GetSerialization(writer, true);
+
+            Assert.Contains("PriceLevel=\"1\"", xml.ToString());
+            Assert.Contains("Spring", xml.ToString());
+        }
+
+        [Fact]
         public void FilterRuleSets_AsTheConfiguratorLoadsThem_IndexTheirRules()
         {
             var sets = new CentralizedProductFilterRuleSets { { 3, new CentralizedProductFilterRuleSet { new CentralizedProductFilterRule { RuleID = 42, ClientIds = new List<Guid>(), ClientGroupingIds = new List<Guid>() } } } };
