@@ -11,16 +11,20 @@ namespace TormeVex.Tests
         private static readonly Guid Id1 = new Guid("11111111-1111-1111-1111-111111111111");
 
         [Fact]
-        public void ConfiguratorInfo_CarriesTheClientToTheConfigurator()
+        public void ConfiguratorInfo_CarriesTheClientAndPromotionsToTheConfigurator()
         {
             var client = new ClientInfo { ClientID = Id1, ClientName = "Harbor Homes", TaxID = "T-9", Groupings = new ClientGroupingList { new ClientGrouping { ClientGroupingID = Id1, IntegrationID = "WEST" } } };
             var loaded = new ConfiguratorInfoByPKVendor();
-            loaded.LoadSerialization(new ConfiguratorInfoByPKVendor(client, null, null, null).GetSerialization());
+            var promotions = new PromotionList { new Promotion { ID = 8, Name = "Spring" } };
+            var applied = new AppliedPromotionList { new AppliedPromotion { PromotionID = 8, AppliedUnitCount = 3 } };
+            loaded.LoadSerialization(new ConfiguratorInfoByPKVendor(client, null, promotions, applied).GetSerialization());
 
             Assert.Equal(Id1, loaded.ClientInfo.ClientID);
             Assert.Equal("Harbor Homes", loaded.ClientInfo.ClientName);
             Assert.Equal("T-9", loaded.ClientInfo.TaxID);
             Assert.Equal("WEST", Assert.Single(loaded.ClientInfo.Groupings).IntegrationID);
+            Assert.Equal("Spring", Assert.Single(loaded.Promotions).Name);
+            Assert.Equal(3, Assert.Single(loaded.AppliedPromotions).AppliedUnitCount);
         }
 
         [Fact]
