@@ -19,8 +19,11 @@ namespace TormeVex.Credentials
         {
             using (NamedPipeServerStream oPipe = new NamedPipeServerStream(ServerID, PipeDirection.Out, 1, PipeTransmissionMode.Byte, PipeOptions.Asynchronous))
             {
-                if (!oPipe.BeginWaitForConnection(null, null).AsyncWaitHandle.WaitOne(Timeout))
+                System.IAsyncResult oWait = oPipe.BeginWaitForConnection(null, null);
+                if (!oWait.AsyncWaitHandle.WaitOne(Timeout))
                     throw new System.TimeoutException("No program read the credentials of " + ServerID + ".");
+                // The pipe counts as connected (and can be written) only once the wait is ended.
+                oPipe.EndWaitForConnection(oWait);
                 using (BinaryWriter oWriter = new BinaryWriter(oPipe, Encoding.UTF8))
                 {
                     oWriter.Write(Credentials.UserName ?? string.Empty);
