@@ -6,7 +6,6 @@ namespace TormeVex
     {
 
 
-        public int Count { get; set; }
 
     }
 }

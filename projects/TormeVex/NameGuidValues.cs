@@ -12,7 +12,6 @@ namespace TormeVex
 
 
 
-        public int Count { get; set; }
 
     }
 }

@@ -6,7 +6,6 @@ namespace TormeVex
     {
 
 
-        public List<TormeVex.ShipDateExclusionMessageList> Values { get; set; }
 
     }
 }

@@ -82,6 +82,17 @@ namespace TormeVex.Tests
         }
 
         [Fact]
+        public void LineReportValues_SavedAsBytesComeBack()
+        {
+            var values = new Quotation.ReportValueList { { "Width", "36" }, { "Height", "48" } };
+            var loaded = new Quotation.ReportValueList();
+            loaded.LoadBinarySerialization(values.GetBinarySerialization());
+
+            Assert.Equal(2, loaded.Count);
+            Assert.Equal("48", loaded["Height"]);
+        }
+
+        [Fact]
         public void FilterRuleSets_AsTheConfiguratorLoadsThem_IndexTheirRules()
         {
             var sets = new CentralizedProductFilterRuleSets { { 3, new CentralizedProductFilterRuleSet { new CentralizedProductFilterRule { RuleID = 42, ClientIds = new List<Guid>(), ClientGroupingIds = new List<Guid>() } } } };

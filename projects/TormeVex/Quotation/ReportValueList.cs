@@ -32,7 +32,6 @@ namespace TormeVex.Quotation
             }
         }
 
-        public int Count { get; set; }
 
 
 
