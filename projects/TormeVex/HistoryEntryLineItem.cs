@@ -17,21 +17,12 @@ namespace TormeVex
 
         public LineItemHistoryTypes LineItemHistoryType { get; set; }
 
-        public Quotation.HistoryAction HistoryAction { get; set; }
-        public string Note { get; set; }
-        public Guid ID { get; set; }
         public Guid LineItemID { get; set; }
         public int NewMasterNumber { get; set; }
-        public Guid QuoteID { get; set; }
         public Guid QuoteHistoryID { get; set; }
-        public Quotation.HistoryEntryDetailHeaderList HistoryEntryDetailHeaderList { get; set; }
         public int OldMasterNumber { get; set; }
         public int NewMinorNumber { get; set; }
         public int OldMinorNumber { get; set; }
-        public Guid MachineID { get; set; }
-        public int Sequence { get; set; }
-        public string UserName { get; set; }
-        public DateTime EntryDate { get; set; }
 
     }
 }

@@ -4,19 +4,6 @@ namespace TormeVex
 {
     public class QuoteBillingInfo : Quotation.AddressInfo
     {
-        public string Name { get; set; }
-        public string Address1 { get; set; }
-        public string Address2 { get; set; }
-        public string Address3 { get; set; }
-        public string City { get; set; }
-        public string County { get; set; }
-        public string State { get; set; }
-        public string Country { get; set; }
-        public string PostalCode { get; set; }
-        public string Phone { get; set; }
-        public string MobilePhone { get; set; }
-        public string Email { get; set; }
-        public string Fax { get; set; }
 
         public bool HasBillingInfo { get; set; }
 

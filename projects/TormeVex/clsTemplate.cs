@@ -8,7 +8,6 @@ namespace TormeVex
         public string Name { get; set; }
         public string Description { get; set; }
         public bool Active { get; set; }
-        public Guid QuoteID { get; set; }
         public Guid ClientID { get; set; }
 
     }
