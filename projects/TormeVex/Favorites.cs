@@ -6,6 +6,7 @@ namespace TormeVex
     {
 
 
+        public int Count { get; set; }
 
     }
 }
