@@ -4,14 +4,15 @@ namespace TormeVex
 {
     public class HistoryEntryLineItem : Quotation.HistoryEntry
     {
+        /// <summary>A new line entry with its own ID and an empty change list, which the loaders read the stored changes into.</summary>
         public HistoryEntryLineItem()
         {
             ID = Guid.NewGuid();
+            HistoryEntryDetailHeaderList = new Quotation.HistoryEntryDetailHeaderList();
         }
 
-        public HistoryEntryLineItem(LineItemHistoryTypes lineItemHistoryType)
+        public HistoryEntryLineItem(LineItemHistoryTypes lineItemHistoryType) : this()
         {
-            ID = Guid.NewGuid();
             LineItemHistoryType = lineItemHistoryType;
         }
 

@@ -8,8 +8,7 @@ namespace TormeVex.Quotation
     {
         public QuoteStatus Status { get; set; }
         public int Sequence { get; set; }
-        /// <summary>The changes of the entry; the loaders read them into the list a new entry holds.</summary>
-        public HistoryEntryDetailHeaderList HistoryEntryDetailHeaderList { get; set; } = new HistoryEntryDetailHeaderList();
+        public HistoryEntryDetailHeaderList HistoryEntryDetailHeaderList { get; set; }
         public string AdditionalDetail { get; set; }
         public DateTime EntryDate { get; set; }
         public Guid MachineID { get; set; }
