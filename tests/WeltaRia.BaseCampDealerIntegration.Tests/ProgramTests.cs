@@ -140,6 +140,11 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
         [Fact]
         public void QuoteOnTheServerIsWrittenAsItsStandardQuote()
         {
+            clsQuotation oQuote = new clsQuotation();
+            oQuote.LoadSerialization(File.ReadAllText(QuoteFile));
+            oQuote.QuotationName = "Kitchen";
+            oQuote.PIT.gUserID = m_gUser;
+            File.WriteAllText(QuoteFile, oQuote.GetSerialization());
             string[] aOutputs = Run();
 
             Assert.Equal(new[] { "0", string.Empty }, aOutputs);
@@ -147,6 +152,8 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
             oStandard.Load(Path.Combine(ProgramFolder, "StandardQuoteSerialization.xml"));
             Assert.Equal(m_gQuote.ToString(), oStandard.SelectSingleNode("/StandardQuote/QuoteID").InnerText);
             Assert.Equal("Harbor Homes", oStandard.SelectSingleNode("/StandardQuote/ClientName").InnerText);
+            Assert.Equal("Kitchen", oStandard.SelectSingleNode("/StandardQuote/QuoteName").InnerText);
+            Assert.Equal(m_gUser.ToString(), oStandard.SelectSingleNode("/StandardQuote/UserID").InnerText);
             Assert.Equal("1900-01-01T12:00:00", oStandard.SelectSingleNode("/StandardQuote/RequestDate").InnerText);
             Assert.Equal(m_gMaster.ToString(), oStandard.SelectSingleNode("/StandardQuote/LineItemMasters/StandardLineItemMaster/LineItemMasterID").InnerText);
             Assert.Contains("UpdateQuoteDealerIntegrationFlag userID=" + m_gUser + " quoteID=" + m_gQuote + " flag=0", RemoteLog());

@@ -72,7 +72,7 @@ namespace ZALDETIA.RemoteDataAccessSQL.Tests
 
             // Without detail generation the entry only says what happened.
             m_oServer.GenerateQuoteHistoryDetail = false;
-            Assert.Null(m_oHistory.GenerateQuoteHistory(quote, m_oHistory.CreateQuoteHistoryXML(quote), checkedOut, null).HistoryEntryDetailHeaderList);
+            Assert.Empty(m_oHistory.GenerateQuoteHistory(quote, m_oHistory.CreateQuoteHistoryXML(quote), checkedOut, null).HistoryEntryDetailHeaderList);
         }
 
         [Fact]

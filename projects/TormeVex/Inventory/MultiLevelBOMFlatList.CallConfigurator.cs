@@ -7,12 +7,13 @@ namespace TormeVex.Inventory
     {
         /// <summary>
         /// Turns the BOMs of the master's lines (each line's BOMXML) into costs and weights per line, priced
-        /// from the server database as of the order date (016's CallConfigurator). No reader of BOMXML
-        /// exists in the build yet, so the costing fails plainly rather than return made-up costs.
+        /// from the server database as of the order date (016's CallConfigurator). The parts are priced by
+        /// the server's CalculatePartCostFromBOM procedure (018's CostingFunctions.GetPartsCostFromBOM),
+        /// which no part holds, so the costing fails plainly rather than return made-up costs.
         /// </summary>
         public static void GenerateCostInformation(clsLineItemMaster lineItemMaster, string connectionString, DateTime orderDate, MultiLevelBOMFlatListByLine bomInfoByLine)
         {
-            throw new NotSupportedException("The line items' BOM XML has no reader in this build: no costs are generated.");
+            throw new NotSupportedException("The parts' costs come from the server's CalculatePartCostFromBOM procedure, which no part holds: no costs are generated.");
         }
     }
 }

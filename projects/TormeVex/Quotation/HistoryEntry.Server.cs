@@ -8,7 +8,7 @@ namespace TormeVex.Quotation
     {
         public QuoteStatus Status { get; set; }
         public int Sequence { get; set; }
-        public HistoryEntryDetailHeaderList HistoryEntryDetailHeaderList { get; set; }
+        public HistoryEntryDetailHeaderList HistoryEntryDetailHeaderList { get; set; } = new HistoryEntryDetailHeaderList();
         public string AdditionalDetail { get; set; }
         public DateTime EntryDate { get; set; }
         public Guid MachineID { get; set; }

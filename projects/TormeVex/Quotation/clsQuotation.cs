@@ -117,7 +117,7 @@ namespace TormeVex.Quotation
             return LineItemMasters.GetEnumerator();
         }
 
-        /// <summary>&lt;Quotation ...&gt; with the quote's own values and its user as attributes, its header, a &lt;LineItemMaster&gt; per line and an &lt;Attachment&gt; per attachment.</summary>
+        /// <summary>&lt;Quotation ...&gt; with the quote's own values and its user as attributes, its header, its contact and project owner, a &lt;LineItemMaster&gt; per line and an &lt;Attachment&gt; per attachment.</summary>
         public string GetSerialization()
         {
             XmlDocument doc = new XmlDocument();
@@ -137,6 +137,10 @@ namespace TormeVex.Quotation
             quote.SetAttribute("MachineID", PIT.gMachineID.ToString());
             if (QuoteHeader?.QuoteHeaderXML != null)
                 quote.AppendChild(doc.CreateElement("QuoteHeader")).InnerText = QuoteHeader.QuoteHeaderXML;
+            if (clientinfo != null)
+                quote.AppendChild(doc.CreateElement("ClientInfo")).InnerText = clientinfo.GetSerialization();
+            if (ProjectOwner != null)
+                quote.AppendChild(doc.CreateElement("ProjectOwner")).InnerText = ProjectOwner.GetSerialization();
             foreach (clsLineItemMaster master in LineItemMasters)
             {
                 quote.AppendChild(master.Write(doc));
@@ -195,6 +199,15 @@ namespace TormeVex.Quotation
                 else if (child.Name == "QuoteHeader")
                 {
                     QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = child.InnerText };
+                }
+                else if (child.Name == "ClientInfo" || child.Name == "ProjectOwner")
+                {
+                    ClientsStruct contact = new ClientsStruct();
+                    contact.LoadSerialization(child.InnerText);
+                    if (child.Name == "ClientInfo")
+                        clientinfo = contact;
+                    else
+                        ProjectOwner = contact;
                 }
                 else if (child.Name == "Attachment")
                 {
