@@ -94,7 +94,7 @@ namespace WeltaRia.BusinessLogic
         public Action<clsLineItemMaster> DisplayWarrantyInfo { get; set; }
         public QuoteSpecialOrderApprovalChanges ForceQuoteSpecialOrderApproval { get; set; }
         public bool IsStepsConfigurator { get; set; }
-        public bool UsingProductList { get; private set; }
+        public bool UsingProductList { get; set; }
         public bool SkipTryAnswerProductSelectionWhenNoChoice { get; set; }
         public bool UpdateAssessmentBasedOnConfiguration { get; set; }
         public clsLineItemMaster EditedLIM { get; set; }
