@@ -4,9 +4,5 @@ namespace TormeVex
 {
     public class Favorites : List<Favorite>
     {
-
-
-        public int Count { get; set; }
-
     }
 }

@@ -53,7 +53,6 @@ namespace WeltaRia
         {
             var selected = new Favorites();
             selected.AddRange(lvLineItems.SelectedItems.Cast<Favorite>());
-            selected.Count = selected.Count<Favorite>();
             if (checkSameClient)
                 clientsDiffer = selected.Select(f => f.ClientID).Distinct().Count() > 1;
             return selected;
