@@ -6,5 +6,10 @@ namespace TormeVex
         {
             return ModelData.ToXml(this);
         }
+
+        public void LoadSerialization(string serialization)
+        {
+            ModelData.FromXml(this, serialization);
+        }
     }
 }

@@ -28,6 +28,16 @@ namespace TormeVex.Tests
         }
 
         [Fact]
+        public void LineParameters_BringTheNomenclatureTestResultsBackFromTheConfigurator()
+        {
+            var results = new NomenclaturePKTestResultData { Questions = { "Color" }, NomenclatureAnswers = { "White" }, NomenclatureAnswerVersion = { "3" } };
+            var loaded = new ConfiguratorLineItemMasterParams();
+            loaded.LoadSerialization(new ConfiguratorLineItemMasterParams { NomenclatureTestResults = results }.GetSerialization());
+
+            Assert.Equal("White", Assert.Single(loaded.NomenclatureTestResults.NomenclatureAnswers));
+        }
+
+        [Fact]
         public void QuoteContact_ReadsBackWhatItWrote()
         {
             var contact = new ClientsStruct { ClientID = Id1, ShipName = "Lee", ShipDiscount = 2.5f, BillingSameAsShipping = true, JobAddress = "1 Dock Rd", CustAccountID = 7 };
