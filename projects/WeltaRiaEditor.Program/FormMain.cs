@@ -520,12 +520,12 @@ namespace WeltaRiaEditor
         private void mnuDimensionAttributes_Click(object sender, EventArgs e) { ShowScreen(() => new PricingByGroup(AppObject, PricingType.DimensionAttribute)); }
         private void mnuDrawingParameterLookups_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuEDIIntegration_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuEditDiscounts_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuEditDiscounts_Click(object sender, EventArgs e) { ShowScreen(() => new Discounts(AppObject)); }
         private void mnuEditorSettings_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuEditPresetDiscounts_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuEditRulesForRuleType_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuExit_Click(object sender, EventArgs e) { Close(); }
-        private void mnuGCXml_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuGCXml_Click(object sender, EventArgs e) { ShowXmlEditor(false); }
         private void mnuGlobalChanges_Click(object sender, EventArgs e) { ShowPreferences(false); }
         private void mnuImageViewer_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuItmMoveAttrToWSIDToWID_Click(object sender, EventArgs e) { OpenPopulateWSIDToWID(); }
@@ -548,7 +548,13 @@ namespace WeltaRiaEditor
         {
             ShowScreen(() => new frmPreferences(preferences, AppObject, !(m_oConfig.EnableBrands && m_oConfig.EnableBrandFiltering)));
         }
-        private void mnuPreferencesXml_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuPreferencesXml_Click(object sender, EventArgs e) { ShowXmlEditor(true); }
+
+        /// <summary>The stored preference or global change XML in the preference screen's XML editor, which saves it as that screen does.</summary>
+        private void ShowXmlEditor(bool preferences)
+        {
+            ShowScreen(() => new frmXmlEditor(AppObject, AppObject.DataAccess.GetPreferencesOrGlobalChangesXml(preferences), preferences, !(m_oConfig.EnableBrands && m_oConfig.EnableBrandFiltering)));
+        }
         private void mnuPricingProfilesManagement_Click(object sender, EventArgs e) { ShowScreen(() => new FormPricingProfileManagement(AppObject)); }
         private void mnuRunConformanceRules_Click(object sender, EventArgs e)
         {

@@ -111,7 +111,7 @@ namespace WeltaRiaEditor.Program.Tests
         public void AMenuItemWhoseScreenNoPartHoldsSaysSoOnce()
         {
             FormMain form = Open(out _);
-            Assert.Equal(new[] { "The screen \"Preferences Xml\" is not available." }, Click(form, "mnuPreferencesXml"));
+            Assert.Equal(new[] { "The screen \"Edit Preset Discounts\" is not available." }, Click(form, "mnuEditPresetDiscounts"));
             form.Close();
         }
 
@@ -157,12 +157,14 @@ namespace WeltaRiaEditor.Program.Tests
             // A conformance rule whose class is no rule: its run fails with the code's message.
             dataAccess.Answers["GetPKConformanceRules"] = new TormeVex.PKConformanceRules.PKConformanceRuleList { new TormeVex.PKConformanceRules.PKConformanceRule { ID = 3, Assembly = "WeltaRiaEditor.dll", Class = "WeltaRiaEditor.NoRule" } };
             typeof(EditorAppObject).GetProperty("ApplicationPath").SetValue(editor, AppDomain.CurrentDomain.BaseDirectory);
+            dataAccess.Answers["GetPreferencesOrGlobalChangesXml"] = "<Preferences />";
             FormMain form = OpenInMemory(editor);
             ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
             var opened = new List<string>();
             string[] marketingRow = null;
             object[] ruleRun = null, translator = null;
-            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "menuItemPricingAttributes", "mnuTemplatesEntryDoorSetupQuestions", "mnuChangeControlComments", "mnuViewChangesHistory", "marketingTextToolStripMenuItem", "mnuRunConformanceRules", "mnuTranslator", "mnuPricingProfilesManagement" })
+            var xmlEditors = new List<string>();
+            foreach (string item in new[] { "mnuSettingsRoom", "mnuClientDiscounts", "mnuEditDiscounts", "productsToolStripMenuItem", "menuItemWindowGroup", "mnuTemplatesMullValues", "mnuTemplatesDimensionCallSizeGroups", "mnuTemplatesEntryDoorOffsets", "menuItemGrilleApps", "menuItemGrillePatterns", "menuItemGrillesGeneral", "mnuNFRCConfiguration", "menuItemPricingAttributes", "mnuTemplatesEntryDoorSetupQuestions", "mnuChangeControlComments", "mnuViewChangesHistory", "marketingTextToolStripMenuItem", "mnuRunConformanceRules", "mnuTranslator", "mnuPricingProfilesManagement", "mnuPreferencesXml", "mnuGCXml" })
                 MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == item).PerformClick(), f =>
                 {
                     // The marketing text screen's progress box closes once its load has read the tree and texts.
@@ -197,6 +199,9 @@ namespace WeltaRiaEditor.Program.Tests
                         var tables = ((ComboBox)f.Controls.Find("cboTable", true)[0]).Items;
                         translator = new object[] { tables.Contains(TranslationTables.Attribute), tables.Contains(TranslationTables.MullValues) };
                     }
+                    // Preferences Xml and GC Xml: the stored XML shown in the editor, titled by its kind.
+                    if (f is frmXmlEditor)
+                        xmlEditors.Add(f.Text + ": " + f.Controls.OfType<TextBox>().Single().Text);
                     if (f is FormMarketingText)
                     {
                         var row = ((TenTec.Windows.iGridLib.iGrid)f.Controls.Find("igMarketingText", true)[0]).Rows[0];
@@ -242,10 +247,12 @@ namespace WeltaRiaEditor.Program.Tests
                     ((Button)f.Controls.Find("btnSave", true)[0]).PerformClick();
                     return DialogResult.OK;
                 });
-            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "PricingByGroup", "PricingCodes", "FormEntryDoorQuestionAssignment", "MessageBoxForm", "FormChangeControlComments", "FormChangeControlViewHistory", "FormMarketingText", "FormSelectPKConformanceRulesToRun", "FormRunPKConformanceRulesAgainstDB", "FormEditTranslations", "MessageBoxForm", "FormPricingProfileManagement" }, opened);
+            Assert.Equal(new[] { "FormRoomEditor", "Discounts", "Discounts", "FormTouchquoteProducts", "frmWindowGroup", "frmMullList", "FormCallSizeGroups", "DrawingOffsetsForm", "GrilleApps", "GrillePatterns", "frmGrilleGeneral", "FormNFRCConfiguration", "PricingByGroup", "PricingCodes", "FormEntryDoorQuestionAssignment", "MessageBoxForm", "FormChangeControlComments", "FormChangeControlViewHistory", "FormMarketingText", "FormSelectPKConformanceRulesToRun", "FormRunPKConformanceRulesAgainstDB", "FormEditTranslations", "MessageBoxForm", "FormPricingProfileManagement", "frmXmlEditor", "frmXmlEditor" }, opened);
             Assert.Equal(new object[] { true, true }, translator);
             Assert.Equal(new object[] { TormeVex.PKConformanceRules.RuleRunStatuses.Failed, "Could not create interface using assembly WeltaRiaEditor.dll and class WeltaRiaEditor.NoRule." }, ruleRun);
             Assert.Equal(new[] { "Windows", "Best seller" }, marketingRow);
+            Assert.Equal(new[] { "Preferences XML: <Preferences />", "Global Changes XML: <Preferences />" }, xmlEditors);
+            Assert.Equal(new object[] { true, false }, dataAccess.Calls.Where(c => c.MethodName == "GetPreferencesOrGlobalChangesXml").Select(c => c.Args[0]).ToArray());
             var assigned = (EntryDoorQuestionAssignmentList)dataAccess.Calls.Single(c => c.MethodName == "SaveEntryDoorQuestionAssignments").Args[0];
             Assert.Equal((sidelite, EntryDoorQuestionCategories.Slab, 1), (assigned.Single().QuestionID, assigned.Single().Category, assigned.Single().DefinitionOrder));
             instance.SetValue(null, null);
