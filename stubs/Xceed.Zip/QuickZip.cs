@@ -1,42 +1,15 @@
-// Stand-in for Xceed Zip (stubs/Xceed.Zip): unzips an archive through DotNetZip.
-using System.IO;
-using System.Text.RegularExpressions;
-using Ionic.Zip;
+// Stand-in for Xceed Zip (stubs/Xceed.Zip): the library checks the licence key its callers set, and
+// no key can be had here, so, as a licence check's stand-in, it always refuses: nothing is unzipped.
+using System;
 
 namespace Xceed.Zip
 {
     public static class QuickZip
     {
-        /// <summary>
-        /// Extracts the files of zipFileName whose name matches one of the wildcard filters
-        /// ("*", "*.dll") into destinationFolder.
-        /// </summary>
+        /// <summary>Refuses: the licence key set in Licenser.LicenseKey is not a valid one.</summary>
         public static void Unzip(string zipFileName, string destinationFolder, bool replaceExisting, bool recursive, bool preservePaths, params string[] filesToUnzip)
         {
-            using (ZipFile zip = ZipFile.Read(zipFileName))
-            {
-                foreach (ZipEntry entry in zip.Entries)
-                {
-                    string name = entry.FileName.TrimEnd('/');
-                    if (entry.IsDirectory || (!recursive && name.IndexOf('/') >= 0) || !Matches(Path.GetFileName(name), filesToUnzip))
-                        continue;
-
-                    if (!preservePaths)
-                        entry.FileName = Path.GetFileName(name);
-                    entry.Extract(destinationFolder, replaceExisting ? ExtractExistingFileAction.OverwriteSilently : ExtractExistingFileAction.DoNotOverwrite);
-                }
-            }
-        }
-
-        private static bool Matches(string fileName, string[] filters)
-        {
-            foreach (string filter in filters)
-            {
-                string pattern = "^" + Regex.Escape(filter).Replace(@"\*", ".*").Replace(@"\?", ".") + "$";
-                if (Regex.IsMatch(fileName, pattern, RegexOptions.IgnoreCase))
-                    return true;
-            }
-            return false;
+            throw new InvalidOperationException("Xceed Zip: the licence key '" + Licenser.LicenseKey + "' is not valid; " + zipFileName + " is not unzipped.");
         }
     }
 }
