@@ -667,7 +667,7 @@ namespace ZALDETIA.AutoloaderLib
 			string sFullPath = m_sImageDirectory + "\\" + value;
 			if(File.Exists(sFullPath))
 			{
-                picParadigmPlus.Image = Image.FromFile(sFullPath);
+                picParadigmPlus.Image = Image.FromFile(AutoloaderLib.ToLocalPath(sFullPath));
 			}
 		}
 

@@ -268,7 +268,7 @@ namespace PKConformanceRulesLibrary
                                                 // being thrown. The Bitmap is not disposed, so the
                                                 // image file may stay locked until the object is
                                                 // finalized.
-                                                wI = new Bitmap(pkImagesDirInfo.FullName + "\\" + imageName);
+                                                wI = new Bitmap(Path.Combine(pkImagesDirInfo.FullName, imageName));
                                             }
                                             catch
                                             {
