@@ -241,7 +241,7 @@ namespace ZALDETIA.LocalDataAccess
         }
 
         /// <summary>
-        /// Saves the quote's file, its lines' files, its status and its links to its parent and
+        /// Saves the quote's file, its lines' files, its number and status and its links to its parent and
         /// child quotes (QuotesToQuotes, which the load reads). A line stored for the quote that
         /// it no longer holds is deleted with DeleteMissingLines, else kept in the quote file (as
         /// for a quote loaded without its lines).
@@ -267,9 +267,9 @@ namespace ZALDETIA.LocalDataAccess
                     }
                 }
                 SaveQuoteFiles(oQD, keptLines);
-                if (Execute("UPDATE Quotes SET Status = @Status WHERE QuoteID = @QuoteID", "@Status", (int)oQD.Status, "@QuoteID", oQD.QuotationID) == 0)
+                if (Execute("UPDATE Quotes SET Status = @Status, QuoteNumber = @QuoteNumber WHERE QuoteID = @QuoteID", "@Status", (int)oQD.Status, "@QuoteNumber", oQD.QuoteNumber, "@QuoteID", oQD.QuotationID) == 0)
                 {
-                    Execute("INSERT INTO Quotes (QuoteID, Status) VALUES (@QuoteID, @Status)", "@QuoteID", oQD.QuotationID, "@Status", (int)oQD.Status);
+                    Execute("INSERT INTO Quotes (QuoteID, QuoteNumber, Status) VALUES (@QuoteID, @QuoteNumber, @Status)", "@QuoteID", oQD.QuotationID, "@QuoteNumber", oQD.QuoteNumber, "@Status", (int)oQD.Status);
                 }
                 foreach (QuoteRelationShip link in oQD.ParentQuotes.Concat(oQD.ChildQuotes))
                 {
