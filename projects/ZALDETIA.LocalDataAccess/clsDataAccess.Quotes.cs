@@ -67,17 +67,17 @@ namespace ZALDETIA.LocalDataAccess
         {
             lock (m_oLockObject)
             {
-                Execute("DELETE FROM Clients WHERE ClientID = @ClientID", "@ClientID", ClientID);
+                // The client's row keeps its name and integration ID; only its extra fields change.
+                Execute("INSERT OR IGNORE INTO Clients (ClientID) VALUES (@ClientID)", "@ClientID", ClientID);
                 List<object> values = new List<object> { "@ClientID", ClientID };
-                string columns = "ClientID", names = "@ClientID";
+                string columns = "ClientID = @ClientID";
                 for (int i = 0; i < Fields.Length && i < cNumberOfExtraFields; i++)
                 {
-                    columns += ", ExtraField" + (i + 1);
-                    names += ", @ExtraField" + (i + 1);
+                    columns += ", ExtraField" + (i + 1) + " = @ExtraField" + (i + 1);
                     values.Add("@ExtraField" + (i + 1));
                     values.Add(Fields[i] ?? string.Empty);
                 }
-                Execute("INSERT INTO Clients (" + columns + ") VALUES (" + names + ")", values.ToArray());
+                Execute("UPDATE Clients SET " + columns + " WHERE ClientID = @ClientID", values.ToArray());
             }
         }
 
