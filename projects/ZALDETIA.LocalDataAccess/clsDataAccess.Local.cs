@@ -1,9 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Data.Common;
-using System.Globalization;
 using System.IO;
-using System.Reflection;
 using System.Xml;
 using TormeVex;
 using TormeVex.Brands;
@@ -159,30 +157,9 @@ namespace ZALDETIA.LocalDataAccess
             }
         }
 
-        /// <summary>The quote's own values that its serialization leaves out: dates, numbers, texts, statuses and IDs.</summary>
-        private static IEnumerable<PropertyInfo> QuoteFields()
-        {
-            foreach (PropertyInfo field in typeof(clsQuotation).GetProperties())
-            {
-                Type type = field.PropertyType;
-                if (field.GetSetMethod() != null && (type == typeof(string) || type.IsPrimitive || type.IsEnum || type == typeof(Guid) || type == typeof(DateTime)))
-                {
-                    yield return field;
-                }
-            }
-        }
-
-        /// <summary>Puts the quote's fields, its extra fields and its header on the quote file's root, beside what its serialization holds.</summary>
+        /// <summary>Puts the quote's extra fields on the quote file's root, beside what its serialization holds (its values, user and header).</summary>
         private static void SaveQuoteFields(clsQuotation quote, XmlElement root)
         {
-            foreach (PropertyInfo field in QuoteFields())
-            {
-                object value = field.GetValue(quote, null);
-                if (value != null && !root.HasAttribute(field.Name))
-                {
-                    root.SetAttribute(field.Name, value is DateTime ? XmlConvert.ToString((DateTime)value, XmlDateTimeSerializationMode.RoundtripKind) : Convert.ToString(value, CultureInfo.InvariantCulture));
-                }
-            }
             for (int i = 0; i < quote.ExtraFields.Length; i++)
             {
                 if (quote.ExtraFields[i] != null)
@@ -190,30 +167,14 @@ namespace ZALDETIA.LocalDataAccess
                     root.SetAttribute("Field" + (i + 1), quote.ExtraFields[i]);
                 }
             }
-            if (quote.QuoteHeader != null && quote.QuoteHeader.QuoteHeaderXML != null)
-            {
-                root.SetAttribute("QuoteHeader", quote.QuoteHeader.QuoteHeaderXML);
-            }
         }
 
-        /// <summary>Gives the quote the fields that SaveQuoteFields put on the quote file's root, and its preferences from their text.</summary>
+        /// <summary>Gives the quote the extra fields that SaveQuoteFields put on the quote file's root, and its preferences from their text.</summary>
         private static void LoadQuoteFields(string serialization, clsQuotation quote)
         {
             XmlDocument doc = new XmlDocument();
             doc.LoadXml(serialization);
             XmlElement root = doc.DocumentElement;
-            foreach (PropertyInfo field in QuoteFields())
-            {
-                if (root.HasAttribute(field.Name))
-                {
-                    string value = root.GetAttribute(field.Name);
-                    Type type = field.PropertyType;
-                    field.SetValue(quote, type == typeof(DateTime) ? XmlConvert.ToDateTime(value, XmlDateTimeSerializationMode.RoundtripKind)
-                        : type == typeof(Guid) ? new Guid(value)
-                        : type.IsEnum ? Enum.Parse(type, value)
-                        : Convert.ChangeType(value, type, CultureInfo.InvariantCulture), null);
-                }
-            }
             for (int i = 0; i < quote.ExtraFields.Length; i++)
             {
                 if (root.HasAttribute("Field" + (i + 1)))
@@ -221,15 +182,12 @@ namespace ZALDETIA.LocalDataAccess
                     quote.ExtraFields[i] = root.GetAttribute("Field" + (i + 1));
                 }
             }
-            if (root.HasAttribute("QuoteHeader"))
-            {
-                quote.QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = root.GetAttribute("QuoteHeader") };
-            }
             // The preferences saved as text come back as the list the configurator reads, as the server loads a client's.
-            if (!string.IsNullOrEmpty(quote.ConfiguratorPreferencesXML))
+            string preferences = root.GetAttribute(nameof(clsQuotation.ConfiguratorPreferencesXML));
+            if (!string.IsNullOrEmpty(preferences))
             {
                 quote.ConfiguratorPreferences = new TormeVex.Preferences.clsPreferencesList();
-                quote.ConfiguratorPreferences.LoadSerialization(quote.ConfiguratorPreferencesXML);
+                quote.ConfiguratorPreferences.LoadSerialization(preferences);
             }
         }
 
