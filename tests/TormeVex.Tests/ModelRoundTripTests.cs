@@ -38,6 +38,16 @@ namespace TormeVex.Tests
         }
 
         [Fact]
+        public void QuoteCopy_KeepsItsAmountsExactly()
+        {
+            var quote = new TormeVex.Quotation.clsQuotation { TotalCustomerPrice = 0.1 + 0.2, MarginPctPreference = 1f / 3f };
+            var copy = quote.SmartClone(true, true);
+
+            Assert.Equal(quote.TotalCustomerPrice, copy.TotalCustomerPrice);
+            Assert.Equal(quote.MarginPctPreference, copy.MarginPctPreference);
+        }
+
+        [Fact]
         public void QuoteContact_ReadsBackWhatItWrote()
         {
             var contact = new ClientsStruct { ClientID = Id1, ShipName = "Lee", ShipDiscount = 2.5f, BillingSameAsShipping = true, JobAddress = "1 Dock Rd", CustAccountID = 7 };

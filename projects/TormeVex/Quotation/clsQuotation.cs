@@ -131,7 +131,8 @@ namespace TormeVex.Quotation
             {
                 object value = field.GetValue(this, null);
                 if (value != null)
-                    quote.SetAttribute(field.Name, value is DateTime ? XmlConvert.ToString((DateTime)value, XmlDateTimeSerializationMode.RoundtripKind) : Convert.ToString(value, CultureInfo.InvariantCulture));
+                    quote.SetAttribute(field.Name, value is DateTime ? XmlConvert.ToString((DateTime)value, XmlDateTimeSerializationMode.RoundtripKind)
+                        : value is double || value is float ? ((IFormattable)value).ToString("R", CultureInfo.InvariantCulture) : Convert.ToString(value, CultureInfo.InvariantCulture));
             }
             quote.SetAttribute("UserID", PIT.gUserID.ToString());
             quote.SetAttribute("MachineID", PIT.gMachineID.ToString());
