@@ -128,14 +128,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
             }
         }
 
-        /// <summary>The serialized drawing stored under the hash code and check digit; null when none is.</summary>
+        /// <summary>The serialized drawing stored under the hash code and check digit (the server's LoadUnitDrawingHash, which LineItemOptions calls too); null when none is.</summary>
         public static byte[] LoadUnitDrawingHash(string hashCode, int checkDigit, SqlConnection connection, int commandTimeout)
         {
-            using (SqlCommand command = new SqlCommand("SELECT DrawingPrimes FROM UnitDrawingHashes WHERE HashCode = @HashCode AND [Checksum] = @Checksum", connection))
+            using (SqlCommand command = new SqlCommand("LoadUnitDrawingHash", connection) { CommandType = CommandType.StoredProcedure })
             {
                 command.CommandTimeout = commandTimeout;
+                command.Parameters.AddWithValue("@CheckDigit", checkDigit);
                 command.Parameters.AddWithValue("@HashCode", hashCode);
-                command.Parameters.AddWithValue("@Checksum", checkDigit);
                 object primes = command.ExecuteScalar();
                 return primes == null || primes == DBNull.Value ? null : Zip.UnZipDataByte((byte[])primes);
             }
