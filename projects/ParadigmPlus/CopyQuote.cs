@@ -41,7 +41,7 @@ namespace ZALDETIA.QuoteManagement.CopyQuote
         /// <summary>
         /// The copy of the quote before the new-quote form names it: a new open quote of the user
         /// with copies of the chosen lines (new IDs, each pointing at the line it came from), no
-        /// child quotes and no parent.
+        /// child quotes, no parent and no quote number yet (the server draws one where it is empty).
         /// </summary>
         public static clsQuotation CreateCloneBeforeNewQuoteForm(clsQuotation quote, clsApplicationObject appObject, QuoteCopyOptions options)
         {
@@ -51,6 +51,7 @@ namespace ZALDETIA.QuoteManagement.CopyQuote
             copy.ReadOnly = false;
             copy.PIT = new PersonalInfoTag { gUserID = appObject.User.UserID, gMachineID = appObject.User.MachineID };
             copy.CreationDate = DateTime.Now;
+            copy.QuoteNumber = copy.UserQuoteNumber = string.Empty;
             if (options != null)
             {
                 if (options.LineItemMastersToCopy != null)

@@ -426,7 +426,8 @@ namespace WeltaRia.ClientApplication
                 //call before save quote
                 if (!m_oProgrammingPoints.BeforeQuoteSave(new BeforeQuoteSaveParameter(AppObject, newQuote)))
                     return false;
-                m_oProgrammingPoints.BeforeQuoteSaveEvent(new SaveQuoteInfo(AppObject, newQuote));
+                SaveQuoteInfo oSaveQuoteInfo = new SaveQuoteInfo(AppObject, newQuote);
+                m_oProgrammingPoints.BeforeQuoteSaveEvent(oSaveQuoteInfo);
                 // and save
                 oSQO.SaveQuote(newQuote, true, true);
 
@@ -463,6 +464,11 @@ namespace WeltaRia.ClientApplication
                 //only open if quote does not have vendor quotes
                 if (newQuote.DealerVendors.Count == 0)
                     Current_OpenQuote(newQuote.QuotationID, false, AppObject.User.ApplicationPreferences.DefaultStartTab, true, true, false, false, true, string.Empty, false);
+
+                // The save's hooks end after the open, as the copy's do (232's AfterQuoteSave ends
+                // the saving state its BeforeQuoteSaveEvent began).
+                m_oProgrammingPoints.AfterQuoteSaveEvent(oSaveQuoteInfo);
+                m_oProgrammingPoints.AfterQuoteSave(newQuote, AppObject);
             }
             finally
             {

@@ -1,0 +1,46 @@
+using System;
+using System.Linq;
+using System.Windows.Forms;
+using TormeVex;
+using TormeVex.Quotation;
+using WeltaRia.ClientApplication;
+using Xunit;
+
+namespace ParadigmPlus.Tests
+{
+    /// <summary>The alternate's save hooks, its quote number and the lines its dialog starts with.</summary>
+    public partial class Form1Tests
+    {
+        [Fact]
+        public void AnAlternateEndsItsSaveWithAfterQuoteSaveAndTakesNoNumberFromItsQuote()
+        {
+            clsQuotation oQuote = SaveQuoteWithLines("Windows");
+            oQuote.QuoteNumber = "Q-1001";
+            Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oQuote, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
+            LaunchRecorder.SaveHooks.Clear();
+
+            Assert.True(m_oForm.OnCreateAlternateWithOptions(oQuote.QuotationID, new CreateAlternateOptions()));
+            Assert.Equal(new[] { "BeforeQuoteSave", "BeforeQuoteSaveEvent", "AfterQuoteSave" }, LaunchRecorder.SaveHooks);
+            clsQuotation oAlternate = LoadLocal(((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).CurrentQuote.QuotationID);
+            Assert.Equal(oQuote.QuotationID, oAlternate.ParentQuotes.Single().ParentID);
+            Assert.True(string.IsNullOrEmpty(oAlternate.QuoteNumber));
+            // The number still finds the quote itself.
+            clsQuotation oFound = new clsQuotation();
+            Assert.True(m_oAppObject.LocalDataAccess.LoadQuote(ref oFound, "Q-1001"));
+            Assert.Equal(oQuote.QuotationID, oFound.QuotationID);
+        }
+
+        [Fact]
+        public void TheAlternatesDialogTicksTheLinesSelectedOnScreenElseAll()
+        {
+            clsQuotation oQuote = SaveQuoteWithLines("Windows");
+            Assert.True(m_oForm.Current_OpenQuote(oQuote.QuotationID, false, null, true, true, false, false, false, string.Empty, false));
+            InDialog<FormAlternateQuote>(() => m_oForm.OnCreateAlternateWithOptions(oQuote.QuotationID, null),
+                oDialog => Assert.Equal(2, ((CheckedListBox)oDialog.Controls["Lines"]).CheckedItems.Count));
+
+            ((ListView)((QuoteControl)m_oForm.Controls["m_oQuoteControl"]).SelectedTab.Controls["Lines"]).Items[1].Selected = true;
+            InDialog<FormAlternateQuote>(() => m_oForm.OnCreateAlternateWithOptions(oQuote.QuotationID, null),
+                oDialog => Assert.Equal("2 Casement", ((CheckedListBox)oDialog.Controls["Lines"]).CheckedItems.Cast<object>().Single().ToString()));
+        }
+    }
+}
