@@ -129,10 +129,11 @@ namespace WeltaRia.ClientApplication
                 m_oLines.Items.Add(new ListViewItem(new[] { oLIM.Number.ToString(), oLIM.Description, oLIM.Quantity.ToString(), oLIM.Price.ToString("N2") }) { Tag = oLIM });
         }
 
-        /// <summary>The IDs of the lines selected.</summary>
+        /// <summary>The IDs of the lines selected; null when none is, so that 071's alternate keeps its dialog's every line ticked.</summary>
         public List<Guid> GetSelectedLIMIDs()
         {
-            return m_oLines.SelectedItems.Cast<ListViewItem>().Select(i => ((clsLineItemMaster)i.Tag).LineItemMasterID).ToList();
+            List<Guid> oIDs = m_oLines.SelectedItems.Cast<ListViewItem>().Select(i => ((clsLineItemMaster)i.Tag).LineItemMasterID).ToList();
+            return oIDs.Count == 0 ? null : oIDs;
         }
 
         private void Lines_SelectedIndexChanged(object sender, EventArgs e)
