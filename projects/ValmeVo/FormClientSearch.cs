@@ -10,8 +10,8 @@ namespace ValmeVo
 {
     /// <summary>
     /// Picks a client of the user's (a manufacturer's are all clients) from the local database:
-    /// the list narrows to the names that contain the text typed; OK hands the selected clients
-    /// on in ClientIDs.
+    /// the list narrows to the names that contain the text typed; OK (enabled while a client is
+    /// selected) hands the selected clients on in ClientIDs.
     /// </summary>
     public class FormClientSearch : Form
     {
@@ -34,6 +34,7 @@ namespace ValmeVo
             butOK.SetBounds(194, 282, 75, 26);
             butOK.Text = "OK";
             butOK.DialogResult = DialogResult.OK;
+            butOK.Enabled = false;
             butCancel.SetBounds(275, 282, 75, 26);
             butCancel.Text = "Cancel";
             butCancel.DialogResult = DialogResult.Cancel;
@@ -43,6 +44,7 @@ namespace ValmeVo
             foreach (NameGUID client in appObject.LocalDataAccess.GetClientsForUser(appObject.User.UserID, appObject.User.Manufacturer, true))
                 m_oClients.Add(client);
             txtSearch.TextChanged += (sender, e) => FillList();
+            lstClients.SelectedIndexChanged += (sender, e) => butOK.Enabled = lstClients.SelectedItem != null;
             lstClients.DoubleClick += (sender, e) => { if (lstClients.SelectedItem != null) { DialogResult = DialogResult.OK; } };
             FillList();
         }
