@@ -126,7 +126,8 @@ namespace ZALDETIA.Autoloader
                         Version = file.GetAttribute("version"),
                         ZipType = (ZipTypes)int.Parse(file.GetAttribute("zip"))
                     });
-                if (alFiles.Count == 0)
+                bool pkUpdate = oAutoloaderLib.CheckManifestNode(AutoloaderLib.Shared.NodeTypes.PK);
+                if (alFiles.Count == 0 && !pkUpdate)
                     return (int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded;
 
                 AutoloaderStatus status = new AutoloaderStatus(oAutoloaderLib.BrandingConfiguration, RootDirectory + @"\Images");
@@ -142,7 +143,7 @@ namespace ZALDETIA.Autoloader
                     while (!status.UICreated && uiThread.IsAlive)
                         Thread.Sleep(50);
                 }
-                bool updated = GetApplicationFiles(m_oALThreadHelper, true);
+                bool updated = GetApplicationFiles(m_oALThreadHelper, true) && (!pkUpdate || GetPKData(m_oALThreadHelper));
                 if (uiThread == null)
                     status.Close();
                 else
@@ -330,6 +331,47 @@ namespace ZALDETIA.Autoloader
                 if (file.GetAttribute("name") == finishedFile)
                     file.SetAttribute("status", "closed");
             manifest.Save(manifestFile);
+        }
+
+        /// <summary>
+        /// The PK section the manifest opened (Autoloader.GetPKData, which 005's messages name): the
+        /// server's configurator version, working path and PK version for the user, the PK's brands
+        /// and their files (PKManifest.xml), downloaded and unzipped by GetPKFilesNew, then recorded in
+        /// the local database as its cache-only path does, and the section closed.
+        /// </summary>
+        private bool GetPKData(AutoloaderStatusThreadHelper threadHelper)
+        {
+            try
+            {
+                bool allBrands = false;
+                int[] userBrands = null;
+                BrandVersionList brands = new BrandVersionList(), missingBrands;
+                FileStructList pkFiles = new FileStructList();
+                Guid versionID = Guid.Empty;
+                string clientVersion = string.Empty;
+                int manifestVersion = 0, requiresConfigUpdate = 0, percentage = 0, parentLevel = 0;
+                DateTime createdDate = DateTime.MinValue;
+                if (!oAutoloaderLib.GetMostRecentConfiguratorPKInformation(ref ConfiguratorVersion, ref ConfiguratorPath, ref PKVersion, ref allBrands, ref userBrands, ConfiguratorID, UserID)
+                    || !oAutoloaderLib.GetBrandVersions(ref brands, ConfiguratorID, PKVersion, UserID)
+                    || !GetPKVersionInformation(ConfiguratorID, ConfiguratorVersion, PKVersion, ref versionID, ref clientVersion, ref manifestVersion, ref requiresConfigUpdate, ref percentage, ref parentLevel, ref createdDate))
+                {
+                    oAutoloaderLib.PostMessageToLogFile("Unable to retrieve PK information from the server for PK version " + PKVersion, "Autoloader.GetPKData", true);
+                    return false;
+                }
+                oAutoloaderLib.IsPKExist(ConfiguratorPath, PKVersion, brands, out missingBrands, null);
+                ProcessBrandManifests(ConfiguratorID, ConfiguratorVersion, PKVersion, pkFiles, brands);
+                SaveSecondaryManifest("PKManifest.xml", pkFiles);
+                if (!GetPKFilesNew(threadHelper, true, pkFiles, brands, missingBrands, null) || !oAutoloaderLib.UpdateLocalBrandVersions(brands)
+                    || !oAutoloaderLib.UpdateLocalDatabaseNewPKVersion(versionID, ConfiguratorVersion, clientVersion, PKVersion, manifestVersion, requiresConfigUpdate, percentage, parentLevel, createdDate))
+                    return false;
+                UpdateManifestNode(AutoloaderLib.Shared.NodeTypes.PK);
+                return true;
+            }
+            catch (Exception ex)
+            {
+                oAutoloaderLib.PostMessageToLogFile("Getting PK version " + PKVersion + " failed: " + ex.Message, "Autoloader.GetPKData", true);
+                return false;
+            }
         }
 
         /// <summary>The server's record of a PK version (AutoloaderLib.GetConfiguratorVersionID).</summary>

@@ -119,11 +119,13 @@ namespace ZALDETIA.Autoloader.Tests
         {
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
             // Not run from a service, it reads the server's configurators too before the download: its own, which the
-            // local database lacks, is listed in the manifest as new, to be fetched at its version and PK version.
+            // local database lacks, is listed in the manifest as new, to be fetched at its version and PK version. After the
+            // files the run gets that PK: it asks the server for the PK's brands, which the stand-in (serving no PK) refuses,
+            // so the run ends in error and the section stays open.
             Directory.CreateDirectory(m_sData);
             File.WriteAllText(Path.Combine(m_sData, "Configurators.xml"), "<Configurators><Configurator ID=\"" + AutoloaderLib.AutoloaderLib.CONFIGURATOR_ID
                 + "\" Name=\"Doors\" VersionID=\"" + Guid.Empty + "\" Version=\"4\" WorkingPath=\"Configurators\\DR\" PKVersion=\"12\" SecondaryName=\"\" SecondaryClass=\"\" /></Configurators>");
-            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1, new string[0]));
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred }, Run("secret", "new content", true, 1, new string[0]));
             Assert.Equal("new content", File.ReadAllText(Path.Combine(m_sRoot, "Temp", "a.txt")));
             System.Xml.XmlDocument manifest = new System.Xml.XmlDocument();
             manifest.Load(Path.Combine(m_sRoot, "AutoloaderManifest.xml"));
@@ -133,6 +135,7 @@ namespace ZALDETIA.Autoloader.Tests
             Assert.Equal("open", ((System.Xml.XmlElement)doors.SelectSingleNode("PKVersion[@newversion='12']")).GetAttribute("status"));
             Assert.Equal("open", ((System.Xml.XmlElement)manifest.SelectSingleNode("/AutoloaderManifest/ProductKnowledge[@newversion='12']")).GetAttribute("status"));
             Assert.Contains("New configurator detected; new version: 4, old version: 0", Log());
+            Assert.Contains("Getting PK version 12 failed: Unknown web method GetBrandVersions", Log());
         }
     
         private AutoloaderStatus Status()
