@@ -2869,7 +2869,7 @@ namespace BaseCampService
                         if (bEqual)
                             return;
 
-                        string sPath = sFile.Substring(sFile.LastIndexOf('\\') + 1);
+                        string sPath = Path.GetFileName(sFile);
 
                         if (sPath.Length > 8) // must have a number in "Sync.enc" after the prefix
                         {
