@@ -308,11 +308,14 @@ namespace ZALDETIA.Autoloader
             return files;
         }
 
-        /// <summary>Writes a manifest of files to download (status open) into the root folder.</summary>
+        /// <summary>
+        /// Writes a manifest of files to download (status open) into the root folder, in the form of
+        /// AutoloaderManifest.xml's Files, which 005's UpdateFilesManifest closes them in.
+        /// </summary>
         private void SaveSecondaryManifest(string manifestName, FileStructList files)
         {
             XmlDocument manifest = new XmlDocument();
-            XmlElement root = (XmlElement)manifest.AppendChild(manifest.CreateElement("PKManifest"));
+            XmlElement root = (XmlElement)manifest.AppendChild(manifest.CreateElement("AutoloaderManifest")).AppendChild(manifest.CreateElement("Files"));
             foreach (FileStruct file in files)
             {
                 XmlElement element = (XmlElement)root.AppendChild(manifest.CreateElement("File"));
@@ -325,12 +328,7 @@ namespace ZALDETIA.Autoloader
         /// <summary>Closes the entry of a downloaded file in the PK manifest.</summary>
         private void UpdatePKManifest(string finishedFile, string manifestFile)
         {
-            XmlDocument manifest = new XmlDocument();
-            manifest.Load(manifestFile);
-            foreach (XmlElement file in manifest.SelectNodes("/PKManifest/File"))
-                if (file.GetAttribute("name") == finishedFile)
-                    file.SetAttribute("status", "closed");
-            manifest.Save(manifestFile);
+            UpdateFilesManifest(finishedFile, manifestFile);
         }
 
         /// <summary>
