@@ -22,9 +22,12 @@ namespace WeltaRia
         FENMERO,
         DBDriven = Database,
         Disabled = FENMERO + 1,
-        OLE,
-        Direct,
-        Messaging,
+        // The harness's names (272) for the values it hands on through UnitTestHelperRoutines.CreateConfigurator and
+        // the configurator to the data access: its first entry reads the version's database tables, and with no entry
+        // chosen the data access decides from the version's folder (DeterminePKVersionAccess).
+        OLE = Unknown,
+        Direct = PKDLLDataMethod,
+        Messaging = Disabled + 1,
         XML,
     }
 }

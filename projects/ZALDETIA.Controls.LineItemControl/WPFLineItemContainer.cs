@@ -76,17 +76,19 @@ namespace ZALDETIA.Controls.LineItemControl {
     }
 
     /// <summary>
-    /// A row of the list: its master, and its line item (null on a master's row); 072's row data
-    /// (LineItemDisplayData) holds WPF types, which Mono cannot load.
+    /// A row of the list: its master, and its line item; a master's row holds the master's line item
+    /// when it has only one (072 shows no child lines under it: its row is the line's). 072's row
+    /// data (LineItemDisplayData) holds WPF types, which Mono cannot load.
     /// </summary>
     public class LineItemRow {
       public clsLineItemMaster LineItemMaster { get; set; }
       public clsLineItem LineItem { get; set; }
-      public bool IsLineItemMaster { get { return LineItem == null; } }
+      public bool IsLineItemMaster { get; set; }
     }
 
     private IEnumerable<LineItemRow> CreateRows(clsLineItemMaster lineItemMaster) {
-      var rows = new List<LineItemRow> { CreateRow(lineItemMaster, null) };
+      var rows = new List<LineItemRow> { new LineItemRow { LineItemMaster = lineItemMaster, IsLineItemMaster = true,
+        LineItem = lineItemMaster.LineItems.Count == 1 ? lineItemMaster.LineItems[0] : null } };
       foreach (clsLineItem lineItem in lineItemMaster.LineItems) {
         rows.Add(CreateRow(lineItemMaster, lineItem));
         if (Settings != null && Settings.ShowFirstLIOnly)

@@ -87,6 +87,76 @@ namespace PKTestHarness.Tests
             }
         }
 
+        /// <summary>The harness over the brand with version 101 selected; a quick code of the brand's QuickCode table names its window set.</summary>
+        private FormNewTestHarness HarnessOverVersion101(string quickCode)
+        {
+            MakeClientFolderOverABrand();
+            using (var connection = new SQLiteConnection("Data Source=" + Path.Combine(m_sPKRoot, "PK101", "ParadigmPlus.db3")))
+            using (var command = connection.CreateCommand())
+            {
+                connection.Open();
+                command.CommandText = "CREATE TABLE WindowsetStandards (standardid text, quickcode text, WSID int);" +
+                    "CREATE TABLE WindowsetStandards2 (standardid text, quickcode text, WSID int, Height real, Width real, numberwide int);" +
+                    "CREATE TABLE QuickCode (id text, code text, stopatlayout int, Windowsetid int, numberwide int);" +
+                    "INSERT INTO QuickCode VALUES (@id, @code, 0, 7, 1)";
+                command.Parameters.AddWithValue("@id", Guid.NewGuid().ToString());
+                command.Parameters.AddWithValue("@code", quickCode);
+                command.ExecuteNonQuery();
+            }
+            SQLiteConnection.ClearAllPools();
+            PKToolsConfig config;
+            clsApplicationObject appObject;
+            Assert.True(PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKTestHarness, null, "", "", "", "", "", out config, out appObject));
+            var form = new FormNewTestHarness(config, appObject, null, default(ZALDETIA.PKTesting.TestHarnessExecutionMode), null);
+            form.Show();
+            ((ComboBox)form.Controls.Find("comboBoxPKVersion", true)[0]).SelectedIndex = 1;
+            return form;
+        }
+
+        /// <summary>The Load Configured Part item: the part number given in its prompt is the quick code Part#number of a new line.</summary>
+        private static List<string> LoadConfiguredPart(FormNewTestHarness form, string partNumber)
+        {
+            return Click(form, "menuItemLoadPartConfig", f =>
+            {
+                foreach (TextBox box in f.Controls.Cast<Control>().SelectMany(c => c.Controls.OfType<TextBox>())) box.Text = partNumber;
+                return DialogResult.OK;
+            });
+        }
+
+        [Fact]
+        public void AConfiguredPartIsANewLineThroughTheDataMethodTheHarnessOffersFirst()
+        {
+            using (FormNewTestHarness form = HarnessOverVersion101("Part#DH1"))
+            {
+                // The data access method list's first entry, Direct, as the harness selects it at the start.
+                Assert.Equal(new[] { "Load Configured Part" }, LoadConfiguredPart(form, "DH1"));
+                var quote = (clsQuotation)typeof(FormNewTestHarness).GetField("oQuote", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+                Assert.Equal("Double Hung, White", quote.LineItemMasters.Cast<clsLineItemMaster>().Single().LineItems[0].Description);
+            }
+        }
+
+        [Fact]
+        public void TheNewLinesSpecialOrderTypeAndDiscountOpenOnItsLineItem()
+        {
+            using (FormNewTestHarness form = HarnessOverVersion101("Part#DH1"))
+            {
+                LoadConfiguredPart(form, "DH1");
+                // The new line is selected: its one line item's special order data and discounts.
+                Assert.Equal(new[] { "Special Order Unit Type" }, Click(form, "menuItemUnitType", f =>
+                {
+                    f.Controls.OfType<TextBox>().Single().Text = "<SpecialOrder />";
+                    return DialogResult.OK;
+                }));
+                var quote = (clsQuotation)typeof(FormNewTestHarness).GetField("oQuote", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+                clsLineItem line = quote.LineItemMasters.Cast<clsLineItemMaster>().Single().LineItems[0];
+                Assert.Equal("<SpecialOrder />", line.ExtraData);
+                // Its discounts and pricing modifiers as the server's load gives them (a new line has none: the report says why).
+                line.Discounts = new TormeVex.NameValue.clsNameValueVisibleList();
+                line.PricingModifiers = new TormeVex.NameValue.clsNameValueVisibleList();
+                Assert.Equal(new[] { "Discount" }, Click(form, "DiscountButton", f => DialogResult.OK));
+            }
+        }
+
         [Fact]
         public void MyBuildOverTheTestVersionSaysItsLocalTestDatabaseIsMissing()
         {
