@@ -101,6 +101,19 @@ namespace PKTestHarness.Tests
         }
 
         [Fact]
+        public void TheUnitTestTemplatesWindowIsLaidOutAndReadsItsTemplatesFromThePKDatabase()
+        {
+            MakeClientFolder();
+            PKToolsConfig config;
+            clsApplicationObject appObject;
+            Assert.True(PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKTestHarness, null, "", "", "", "", "", out config, out appObject));
+            typeof(PKToolsConfig).GetField("m_sMainPPlusConnectionString", BindingFlags.NonPublic | BindingFlags.Instance)
+                .SetValue(config, "Server=127.0.0.1,1;Database=PKPlus;User ID=pk;Password=pk;Connect Timeout=1");
+            // As the harness's Unit Test Templates item opens it: past its layout, at the PK database on SQL Server.
+            Assert.Throws<System.Data.SqlClient.SqlException>(() => new FormUnitTestTemplates(appObject, true, null, config));
+        }
+
+        [Fact]
         public void ALineLoadedFromTheClipboardShowsItsUnitXml()
         {
             MakeClientFolder();
