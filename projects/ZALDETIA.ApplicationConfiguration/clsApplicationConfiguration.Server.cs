@@ -20,7 +20,8 @@ namespace ZALDETIA.ApplicationConfiguration
 
         public string CommentRoomFieldTitle { get; set; }
         public bool IncludeIncompletePaymentsInTotals { get; set; }
-        public List<string> DuplicateClientCheckFields { get; set; }
+        /// <summary>The client fields a new client is checked against for duplicates, as the configuration lists them (comma separated).</summary>
+        public List<string> DuplicateClientCheckFields { get; set; } = new List<string>();
         public string AddressReplaceTextForBilling { get; set; }
         public string CustomStoredProcedureToExecuteOnProjectSQLSave { get; set; }
         public string QuoteArchiveSearchFields { get; set; }
@@ -61,6 +62,10 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "AddressReplaceTextForBilling": AddressReplaceTextForBilling = sValue; break;
                 case "CustomStoredProcedureToExecuteOnProjectSQLSave": CustomStoredProcedureToExecuteOnProjectSQLSave = sValue; break;
                 case "QuoteArchiveSearchFields": QuoteArchiveSearchFields = sValue; break;
+                case "DuplicateClientCheckFields":
+                    DuplicateClientCheckFields = new List<string>(sValue.Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries));
+                    DuplicateClientCheckFields = DuplicateClientCheckFields.ConvertAll(s => s.Trim());
+                    break;
                 case "SeparationMode":
                     TormeVex.SeparationMode.SeparationMode eMode;
                     if (Enum.TryParse(sValue, out eMode)) SeparationMode = eMode;
