@@ -311,14 +311,15 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     {
                         while (reader.Read())
                         {
+                            int iBrandId = 0, iMaxVersion = 0;
                             if (reader["brandid"] != DBNull.Value)
                             {
-                                int iBrandId = Int32.Parse(reader["brandid"].ToString());
+                                iBrandId = Int32.Parse(reader["brandid"].ToString());
                             }
 
                             if (reader["maxversion"] != DBNull.Value)
                             {
-                                int iMaxVersion = Int32.Parse(reader["maxversion"].ToString());
+                                iMaxVersion = Int32.Parse(reader["maxversion"].ToString());
                             }
 
                             // A brand whose RulesXML is NULL produces no entry at all, so callers
@@ -331,6 +332,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 xdDoc.LoadXml((string)reader["RulesXML"]);
                                 CentralizedProductFilterRuleSet oCentralizedProductFilterRuleSet = new CentralizedProductFilterRuleSet();
                                 oCentralizedProductFilterRuleSet.LoadSerialization(xdDoc.DocumentElement);
+                                // The rules XML holds the rules alone: the set's brand and version are the row's.
+                                oCentralizedProductFilterRuleSet.BrandId = iBrandId;
+                                oCentralizedProductFilterRuleSet.VersionNumber = iMaxVersion;
 
                                 // A negative BrandId is never added, and if two rows yield the
                                 // same BrandId the first one read wins. Rows are ordered by brand,
