@@ -5,8 +5,8 @@ namespace TormeVex
 {
     public class ClientGroupingList : List<ClientGrouping>
     {
-        /// <summary>The IDs of the groupings hashed into a rule set's key (null until set).</summary>
-        public List<Guid> HashedIDList { get; set; }
+        /// <summary>The IDs of the groupings in the list, which a filter rule granted to a grouping is matched against.</summary>
+        public List<Guid> HashedIDList { get { return ConvertAll(grouping => grouping.ClientGroupingID); } }
 
     }
 }
