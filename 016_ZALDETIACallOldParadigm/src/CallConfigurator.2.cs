@@ -426,6 +426,14 @@ namespace ZALDETIA.CallOldParadigm
                         updatedLines = new LineItemMasterList();
                         updatedLines.LoadSerialization(xmlLines);
                     }
+                    // The user's configuration changes come back as text, as from an edit.
+                    if (UserConfigurationChanges != null)
+                    {
+                        if (!string.IsNullOrEmpty(configurator.UserConfigurationChangesSerialized))
+                            UserConfigurationChanges.LoadSerialization(configurator.UserConfigurationChangesSerialized);
+                        else
+                            UserConfigurationChanges = null;
+                    }
                 }
                 else
                 {
