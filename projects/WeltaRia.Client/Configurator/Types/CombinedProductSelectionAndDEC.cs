@@ -49,9 +49,23 @@ namespace WeltaRia.DECGraphic
                 Icon = configuration.FormIcon;
             }
 
-            session = new ConfigurationSession(configuration, context);
+            session = new ConfigurationSession(configuration, SessionContext(context));
             FormClosing += (s, e) => e.Cancel = !Close(DialogResult);
             Load += (s, e) => ShowQuestions();
+        }
+
+        /// <summary>The session's context for the flow the configurator names: a new line's or an edit's.</summary>
+        private static ConfigurationSessionContexts SessionContext(ConfigurationSessionContexts context)
+        {
+            switch (context)
+            {
+                case ConfigurationSessionContexts.GeneralNewConfigurationFlow:
+                    return ConfigurationSessionContexts.NewLine;
+                case ConfigurationSessionContexts.GeneralEditConfigurationFlow:
+                    return ConfigurationSessionContexts.EditLine;
+                default:
+                    return context;
+            }
         }
 
         /// <summary>True once the line was finished, false once it was cancelled, null while the dialog is open.</summary>
