@@ -1,3 +1,4 @@
+using System.IO;
 using TormeVex;
 
 namespace WeltaRia
@@ -6,12 +7,20 @@ namespace WeltaRia
     public static class LoadTestHarnessPKDLLInfo
     {
         /// <summary>
-        /// The list's serialization for the PK folder and version. Plainest body: nothing in the tree writes
-        /// the test harness's list, so it is an empty list (the configurator's list is then emptied).
+        /// The list's serialization for the PK folder and version: the brands' PK_DLLList files in the folder and its
+        /// brands' folders, which the configurator reads for a versioned PK in its version's folder (GetPKDLLInfo).
         /// </summary>
         public static string GetCurrentPKDLLList(string PKPath, int PKVersion)
         {
-            return ModelData.ToXml(new PKDLLInfoByVersionList());
+            PKDLLInfoByVersionList list = new PKDLLInfoByVersionList();
+            if (Directory.Exists(PKPath))
+            {
+                foreach (string file in Directory.GetFiles(PKPath, "PK_DLLList_*.dat", SearchOption.AllDirectories))
+                {
+                    list.LoadBinarySerialization(File.ReadAllBytes(file));
+                }
+            }
+            return ModelData.ToXml(list);
         }
     }
 }
