@@ -8,7 +8,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
     /// <summary>
     /// The add/edit shipment window, in no part: 013's shipment editor (AddEditShipmentControl, which acts fully only on a form
     /// named "AddEditShipment") with Save, which takes the editor's input (SaveInputs) and saves the shipment with its work order
-    /// groups through the data access, and Close.
+    /// groups through the data access, and Close. The editor's Exception Report opens the shipment's report selection.
     /// </summary>
     public class FormAddEditShipment : Form
     {
@@ -30,7 +30,18 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             Controls.Add(buttons);
             CancelButton = btnClose;
             btnSave.Click += btnSave_Click;
+            addEditShipmentControl1.PrintExceptionReport += shipment => PrintExceptionReport(shipment, AppObject);
             addEditShipmentControl1.Initialize(AppObject, DataAccess, Config, Shipment, IsEdit, false);
+        }
+
+        /// <summary>The summary's Exception Report: the shipment's report selection (013's), which offers its exception reports when a group is loaded short.</summary>
+        private void PrintExceptionReport(Shipment Shipment, clsApplicationObject AppObject)
+        {
+            using (ShippingReportSelection selection = new ShippingReportSelection())
+            {
+                selection.Initialize(new ShipmentList { Shipment }, m_oDataAccess, AppObject.User);
+                selection.ShowDialog(this);
+            }
         }
 
         public AddEditShipmentControl ShipmentControl

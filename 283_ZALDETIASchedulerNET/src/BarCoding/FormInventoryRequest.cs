@@ -47,6 +47,8 @@ namespace ZALDETIA.SchedulerNET.BarCoding
             // Must follow the assignment above. Binding the location list raises
             // cboLocation_SelectedIndexChanged, which loads sub-locations through m_oDataAccess.
             LoadLocationComboBox();
+            LoadPreferences();
+            this.FormClosed += (sender, e) => SavePreferences();
 
             // The custom KeyPressEvent of the status control feeds the same handler, so keys
             // received by the control reach the same input buffer as keys sent to the form.

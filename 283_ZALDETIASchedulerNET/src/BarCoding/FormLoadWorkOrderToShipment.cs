@@ -1146,6 +1146,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 
 		private void FormLoadWorkOrderToShipment_FormClosed(object sender, FormClosedEventArgs e)
 		{
+			SavePreferences();
 			if (this.UpdateShipping != null)
 			{
 				// Lets listeners refresh shipping data after scans made on this form.
