@@ -1,13 +1,15 @@
 using System;
+using System.Collections.Generic;
 using System.Data;
 using System.Linq;
 using System.Windows.Forms;
+using TormeVex.Scheduling;
 using Xunit;
 using ZALDETIA.SchedulerNET.BarCoding;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {
-    /// <summary>What the screens hand their host or keep between openings: the shipment editor's Exception Report, the scan forms' preferences.</summary>
+    /// <summary>What the screens hand their host or keep between openings (the shipment editor's Exception Report, the scan forms' preferences), and the parts receiving's rows.</summary>
     public partial class ScreenTests
     {
         private class TwoLocations : ScreenData
@@ -64,6 +66,29 @@ namespace ZALDETIA.SchedulerNET.Tests
             {
                 request.Show();
                 Assert.Equal(3, Find<ComboBox>(request, "cboLocation").SelectedValue);
+            }
+        }
+        [Fact]
+        public void ReceiveAllShowsEachUngroupedPartAndEachGroupOnceWithWhatIsLeftToReceive()
+        {
+            m_oData.PurchaseOrders.Add("PO-79", new PurchaseOrderInfo { PurchaseOrderNumber = "PO-79", Status = PurchasedPartStatusEnum.Approved, PurchasedParts = new List<PurchasedPartInfo>
+            {
+                new PurchasedPartInfo { PartCode = "SC-1", Quantity = 5, ReceivedQuantity = 1, PurchaseUoM = "EA" },
+                new PurchasedPartInfo { PartCode = "SC-2", Quantity = 3, PurchaseUoM = "EA" },
+                new PurchasedPartInfo { PurchasedPartsGroupsID = 4, PartCode = "IG-1", Quantity = 2, PurchaseUoM = "EA" },
+                new PurchasedPartInfo { PurchasedPartsGroupsID = 4, PartCode = "IG-1", Quantity = 4, PurchaseUoM = "EA" },
+                new PurchasedPartInfo { PurchasedPartsGroupsID = 6, PartCode = "IG-2", Quantity = 1, PurchaseUoM = "EA" },
+                new PurchasedPartInfo { PurchasedPartsGroupsID = 4, PartCode = "IG-3", Quantity = 2, PurchaseUoM = "EA" }
+            } });
+            using (Form receive = (Form)m_oWindow.OpenScreen("Bar Coding/Receive Parts"))
+            {
+                foreach (char c in "PO-79\r")
+                    typeof(Control).GetMethod("OnKeyPress", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                        .Invoke(Find<TextBox>(receive, "txtInput"), new object[] { new KeyPressEventArgs(c) });
+                Find<Button>(receive, "btnReceiveAll").PerformClick();
+
+                Assert.Equal(new[] { "SC-1 4 EA", "SC-2 3 EA", "IG-1 6 EA", "IG-2 1 EA", "IG-3 2 EA" },
+                    Find<ListView>(receive, "lvPurchasedParts").Items.Cast<ListViewItem>().Select(i => i.Text + " " + i.SubItems[6].Text));
             }
         }
     }

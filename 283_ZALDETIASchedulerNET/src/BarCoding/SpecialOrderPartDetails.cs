@@ -473,9 +473,10 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 					
 					ListViewItem item = new ListViewItem();
 					FillListViewItem(item, pp, LastPPGID);
-					// Only parts that begin a group get a row. Later parts of the same group are
-					// folded into the last row by FillListViewItem instead.
-					if(pp.PurchasedPartsGroupsID!= LastPPGID)
+					// Each ungrouped part and each part that begins a group gets a row, as
+					// FillListViewItem fills it. Later parts of the same group are folded into the
+					// last row by FillListViewItem instead.
+					if(pp.PurchasedPartsGroupsID!= LastPPGID || pp.PurchasedPartsGroupsID == 0)
 						lvPurchasedParts.Items.Add(item);
 					OutstandingQuantity +=  pp.Quantity - pp.ReceivedQuantity;
 					// The ID is taken from the parts list by the same index i, so it belongs to
@@ -577,10 +578,8 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 					if(pp.ReceivingQuantity != 0)
 						btnConfirm.Enabled = true;
 
-					// The parts list is indexed with the list view's row index here. The two only
-					// line up while each group has one part, because merged groups give fewer rows
-					// than parts.
-					LastPPGID = m_oPurchaseOrder.PurchasedParts[i].PurchasedPartsGroupsID;
+					// The row's own group, since merged groups give fewer rows than parts.
+					LastPPGID = pp.PurchasedPartsGroupsID;
 				}
 			}
 			OnGrabFocus();
@@ -589,8 +588,8 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 		private void UpdateListViewItem(PurchasedPartInfo pp, int lvIndex, int LastPPGID)
 		{
 			// When the group matches the previous row, the cell text is read back as a whole
-			// integer before adding. A value like "6 EA" still carries its unit.
-			if(pp.PurchasedPartsGroupsID == LastPPGID)
+			// integer before adding. Ungrouped parts (group 0) each keep their own row.
+			if(pp.PurchasedPartsGroupsID == LastPPGID && LastPPGID != 0)
 				lvPurchasedParts.Items[lvIndex].SubItems[6].Text = 
 					Convert.ToString(Convert.ToInt32(lvPurchasedParts.Items[lvIndex].SubItems[6].Text) + 
 					pp.ReceivedQuantity + pp.ReceivingQuantity) + " " + pp.PurchaseUoM;
