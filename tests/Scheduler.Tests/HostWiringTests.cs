@@ -9,7 +9,7 @@ using ZALDETIA.SchedulerNET.BarCoding;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {
-    /// <summary>What the screens hand their host or keep between openings (the shipment editor's Exception Report, the scan forms' preferences), and the parts receiving's rows.</summary>
+    /// <summary>What the screens hand their host or keep between openings (the shipment editor's Exception Report, the scan forms' preferences), the parts receiving's rows and the invoices screen's layout.</summary>
     public partial class ScreenTests
     {
         private class TwoLocations : ScreenData
@@ -90,6 +90,15 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(new[] { "SC-1 4 EA", "SC-2 3 EA", "IG-1 6 EA", "IG-2 1 EA", "IG-3 2 EA" },
                     Find<ListView>(receive, "lvPurchasedParts").Items.Cast<ListViewItem>().Select(i => i.Text + " " + i.SubItems[6].Text));
             }
+        }
+        [Fact]
+        public void AnInvoicesTabPreferenceNarrowerThanTheSearchKeepsTheSearchWhole()
+        {
+            Control screen = null;
+            MessageBoxCloser.Answer(() => screen = m_oWindow.OpenScreen("Invoicing/Invoices"), dialog => DialogResult.OK);
+            ((Invoicing.StandardInvoiceControl)screen).TabPreference = new Preference.TabPreference { Size1 = new System.Drawing.Size(100, 100), Size2 = new System.Drawing.Size(400, 400) };
+
+            Assert.Equal(Find<Invoicing.InvoiceSearchControl>(screen, "invoiceSearchControl1").MinWidth, ((SplitContainer)screen.Controls["splitInvoice"]).SplitterDistance);
         }
     }
 }

@@ -280,7 +280,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             {
                 // The invoice splitter is never set narrower than the minimum width of the search
                 // control.
-                if (m_TabPreference.Size2.Width < invoiceSearchControl1.MinWidth)
+                if (m_TabPreference.Size1.Width < invoiceSearchControl1.MinWidth)
                     splitInvoice.SplitterDistance = invoiceSearchControl1.MinWidth;
                 else
                     splitInvoice.SplitterDistance = m_TabPreference.Size1.Width;
