@@ -3,13 +3,13 @@ using System.Collections.Generic;
 using System.Xml;
 using TormeVex;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.MessageManagement;
 
 namespace WeltaRia.ZALDETIAMessageManager
 {
     /// <summary>
-    /// Applies the quote's messages not yet processed to the local quote: each message's "Quote"
-    /// object (a Quote element whose children are the changed fields) updates the quote's fields.
+    /// Applies the quote's messages not yet processed to the local quote: a message that carries
+    /// messagedata/updatedatabase/quote (the server's updatequote, pendingverification and
+    /// verificationcomplete messages, written in the invariant culture) updates the quote's fields.
     /// </summary>
     public class ProcessMessagesForQuote
     {
@@ -26,8 +26,7 @@ namespace WeltaRia.ZALDETIAMessageManager
         public List<string> ErrorMessages { get; private set; }
 
         /// <summary>
-        /// True when a message changed the quote. A message the server marked failed is kept
-        /// processed with its info as its error; a failure here is put in ErrorMessages.
+        /// True when a message changed the quote; a failure here is put in ErrorMessages.
         /// </summary>
         public bool ProcessMessages()
         {
@@ -39,21 +38,12 @@ namespace WeltaRia.ZALDETIAMessageManager
                     continue;
                 try
                 {
-                    string sQuote = null;
-                    IFormatProvider oFormat;
-                    MessagingReturnStatus oStatus = MessageManager.AcquireObject(oMessage.MessageText, "Quote", ref sQuote, out oFormat);
-                    if (oStatus.fReturn)
-                    {
-                        XmlDocument oQuote = new XmlDocument();
-                        oQuote.XmlResolver = null;
-                        oQuote.LoadXml(sQuote);
-                        bChanged |= oMessages.UpdateQuoteFields(oQuote.DocumentElement, m_gQuoteID, oFormat ?? System.Globalization.CultureInfo.InvariantCulture);
-                    }
-                    else
-                    {
-                        oMessage.ErrorOccurred = true;
-                        oMessage.ErrorMessage = oStatus.sAdditionalInfo;
-                    }
+                    XmlDocument oText = new XmlDocument();
+                    oText.XmlResolver = null;
+                    oText.LoadXml(oMessage.MessageText);
+                    XmlNode oQuote = oText.SelectSingleNode("//messagedata/updatedatabase/quote");
+                    if (oQuote != null)
+                        bChanged |= oMessages.UpdateQuoteFields(oQuote, m_gQuoteID, System.Globalization.CultureInfo.InvariantCulture);
                     oMessage.ProcessingFinished = true;
                     oMessages.UpdateMessage(oMessage);
                 }
