@@ -359,6 +359,10 @@ namespace ZALDETIA.Autoloader
                 oAutoloaderLib.IsPKExist(ConfiguratorPath, PKVersion, brands, out missingBrands, null);
                 ProcessBrandManifests(ConfiguratorID, ConfiguratorVersion, PKVersion, pkFiles, brands);
                 SaveSecondaryManifest("PKManifest.xml", pkFiles);
+                // 005 makes each PK file's Temp folder and sets it hidden, which Mono refuses on a folder it has
+                // just made (its DirectoryInfo keeps the state read before Create): the folders are made first.
+                foreach (FileStruct file in pkFiles)
+                    Directory.CreateDirectory(Path.GetDirectoryName(TempDirectory + file.FileName));
                 if (!GetPKFilesNew(threadHelper, true, pkFiles, brands, missingBrands, null) || !oAutoloaderLib.UpdateLocalBrandVersions(brands)
                     || !oAutoloaderLib.UpdateLocalDatabaseNewPKVersion(versionID, ConfiguratorVersion, clientVersion, PKVersion, manifestVersion, requiresConfigUpdate, percentage, parentLevel, createdDate))
                     return false;

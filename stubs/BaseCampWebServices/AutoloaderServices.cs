@@ -9,6 +9,12 @@
 //   Configurators.xml  <Configurators><Configurator ID="guid" Name=".." VersionID="guid" Version="n"
 //                        WorkingPath=".." PKVersion="n" SecondaryName=".." SecondaryClass=".." /></Configurators>
 //                      the configurators the server holds, each at its current version and PK version
+//                        ([ManifestVersion="n" RequiresConfigUpdate="n" Percentage="n" ParentLevel="n"]: the
+//                        values GetConfiguratorVersionID gives for that version, 0 where left out)
+//   Braberen\<working path>\pk<PK version>\   a PK version of a configurator: its own files are the main
+//                      PK (brand 0), each folder named after a brand's BackendName in Brands.xml (see
+//                      QuoteService.cs) holds that brand's files (zips); each file is one chunk of the
+//                      PK manifests. No PK assemblies, dependencies or patches are served.
 // Sign-in opens a session that lasts while the stand-in runs; a wrong password is refused. Status
 // and log calls go to Remote.log.
 using System;
@@ -18,6 +24,7 @@ using System.IO.Compression;
 using System.Linq;
 using System.Security.Cryptography;
 using System.Text;
+using System.Text.RegularExpressions;
 using System.Xml;
 
 namespace BaseCampWebServices
@@ -71,7 +78,7 @@ namespace BaseCampWebServices
                 case "GetCurrentConfiguratorPKInformation":
                     // The configurator's current version, working path and PK version from Configurators.xml;
                     // the user's brands are those its Brands attribute lists (none listed: all brands).
-                    XmlElement oConfigurator = Elements("Configurators.xml", "Configurator").FirstOrDefault(c => SameGuid(c.GetAttribute("ID"), Call["configuratorID"]));
+                    XmlElement oConfigurator = Configurator(Call["configuratorID"]);
                     XmlElement oBrandsUser = User(Call["userID"]);
                     string sBrands = oBrandsUser == null ? string.Empty : oBrandsUser.GetAttribute("Brands");
                     Add(oReply, Call.Method + "Result", oConfigurator == null || oBrandsUser == null ? "Failed" : "Success");
@@ -82,6 +89,63 @@ namespace BaseCampWebServices
                     XmlElement oUserBrands = Add(oReply, "userBrands", null);
                     foreach (string sBrand in sBrands.Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries))
                         Add(oUserBrands, "int", sBrand.Trim());
+                    return true;
+                case "GetBrandVersions":
+                    // The brands of the PK version's folder, as the Autoloader's BrandVersionList reads them.
+                    string sPK = PKFolder(Call["configuratorID"], Call["pkVersion"]);
+                    XmlDocument oBrands = new XmlDocument();
+                    XmlElement oBrandList = (XmlElement)oBrands.AppendChild(oBrands.CreateElement("ArrayOfBrandVersion"));
+                    IEnumerable<string[]> oAllBrands = new[] { new[] { "0", string.Empty } }.Concat(Elements("Brands.xml", "Brand").Select(b => new[] { b.GetAttribute("ID"), b.GetAttribute("BackendName") }));
+                    foreach (string[] sBrand in oAllBrands.Where(b => sPK != null && (b[1].Length == 0 ? Directory.GetFiles(sPK).Length > 0 : Directory.Exists(Path.Combine(sPK, b[1])))))
+                    {
+                        XmlElement oBrand = Add(oBrandList, "BrandVersion", null);
+                        foreach (string[] sField in new[] { new[] { "BrandID", sBrand[0] }, new[] { "BrandName", sBrand[1] }, new[] { "PKVersion", Call["pkVersion"] }, new[] { "BrandPKVersion", Call["pkVersion"] } })
+                            Add(oBrand, sField[0], sField[1]);
+                    }
+                    Add(oReply, Call.Method + "Result", sPK == null ? "Failed" : "Success");
+                    Add(oReply, "serializedBrandVersions", oBrands.OuterXml);
+                    return true;
+                case "GetServerZippedPKManifest":
+                case "GetServerZippedBrandPKManifest":
+                    // The files of the main PK (the PK version's folder) or of a brand's folder in it.
+                    string sPKFiles = PKFolder(Call["configuratorID"], Call["pkVersion"]);
+                    if (sPKFiles != null && Call["brand"] != null)
+                        sPKFiles = Path.Combine(sPKFiles, Path.GetFileName(Call["brand"]));
+                    bool bPKFound = sPKFiles != null && Directory.Exists(sPKFiles);
+                    Add(oReply, Call.Method + "Result", bPKFound ? "Success" : "Failed");
+                    Add(oReply, "serverPKManifest", bPKFound ? PKManifest(sPKFiles) : string.Empty);
+                    return true;
+                case "GetServerZippedPKPatchManifest":
+                    // No PK patches are served here: the patch manifest is not found, and the full files are fetched.
+                    Add(oReply, Call.Method + "Result", "Failed");
+                    Add(oReply, "serverPKPatchManifest", string.Empty);
+                    return true;
+                case "GetConfiguratorVersionID":
+                    // The record of a configurator version where Configurators.xml holds it at that version and PK version.
+                    XmlElement oVersion = Configurator(Call["configuratorID"]);
+                    bool bVersion = oVersion != null && oVersion.GetAttribute("Version") == Call["configuratorVersion"] && oVersion.GetAttribute("PKVersion") == Call["pkVersion"];
+                    string sVersionPK = bVersion ? PKFolder(Call["configuratorID"], Call["pkVersion"]) : null;
+                    Add(oReply, Call.Method + "Result", bVersion ? "Success" : "Failed");
+                    Add(oReply, "versionID", bVersion ? oVersion.GetAttribute("VersionID") : Guid.Empty.ToString());
+                    Add(oReply, "clientVersion", bVersion ? oVersion.GetAttribute("WorkingPath") : string.Empty);
+                    Func<string, string> fValue = a => bVersion && oVersion.HasAttribute(a) ? oVersion.GetAttribute(a) : "0";
+                    Add(oReply, "manifestVersion", fValue("ManifestVersion"));
+                    Add(oReply, "requiresConfigUpdate", fValue("RequiresConfigUpdate"));
+                    Add(oReply, "percentage", fValue("Percentage"));
+                    Add(oReply, "resultsInfo", string.Empty);
+                    Add(oReply, "parentLevel", fValue("ParentLevel"));
+                    Add(oReply, "pkDependencies", string.Empty);
+                    Add(oReply, "sourceCreatedDate", XmlConvert.ToString(sVersionPK == null ? DateTime.MinValue : Directory.GetCreationTime(sVersionPK), XmlDateTimeSerializationMode.RoundtripKind));
+                    return true;
+                case "GetFileChunkNZip":
+                    // A PK file whole, as its manifest lists it.
+                    Add(oReply, "GetFileChunkNZipResult", Convert.ToBase64String(File.ReadAllBytes(DataFile(Call["fileName"]))));
+                    return true;
+                case "IsAlive":
+                    Add(oReply, "IsAliveResult", "true");
+                    return true;
+                case "AreFilesExist":
+                    Add(oReply, "AreFilesExistResult", Call.Parameter("arFiles").ChildNodes.Cast<XmlNode>().All(f => File.Exists(DataFile(f.InnerText))) ? "true" : "false");
                     return true;
                 case "GetServerConfigurators":
                     // The configurators of Configurators.xml, eight values each in the order the Autoloader reads them.
@@ -131,6 +195,39 @@ namespace BaseCampWebServices
         private XmlElement User(string ID)
         {
             return Users().FirstOrDefault(u => SameGuid(u.GetAttribute("ID"), ID));
+        }
+
+        private XmlElement Configurator(string ID)
+        {
+            return Elements("Configurators.xml", "Configurator").FirstOrDefault(c => SameGuid(c.GetAttribute("ID"), ID));
+        }
+
+        /// <summary>The folder of a configurator's PK version, null where there is none.</summary>
+        private string PKFolder(string ConfiguratorID, string PKVersion)
+        {
+            XmlElement oConfigurator = Configurator(ConfiguratorID);
+            string sFolder = oConfigurator == null ? null : DataFile("\\Braberen\\" + oConfigurator.GetAttribute("WorkingPath") + "\\pk" + int.Parse(PKVersion));
+            return sFolder != null && Directory.Exists(sFolder) ? sFolder : null;
+        }
+
+        /// <summary>A PK manifest: the files of a folder, each named under Braberen with its size.</summary>
+        private string PKManifest(string Folder)
+        {
+            XmlDocument oManifest = new XmlDocument();
+            XmlElement oRoot = (XmlElement)oManifest.AppendChild(oManifest.CreateElement("ZALDETIAManifest"));
+            foreach (string sFile in Directory.GetFiles(Folder))
+            {
+                XmlElement oFile = Add(oRoot, "file", null);
+                oFile.SetAttribute("name", sFile.Substring(DataFile("\\Braberen").Length).Replace(Path.DirectorySeparatorChar, '\\'));
+                oFile.SetAttribute("filesize", new FileInfo(sFile).Length.ToString());
+            }
+            return oManifest.OuterXml;
+        }
+
+        /// <summary>A file of the data folder by its server name, "\folder\name".</summary>
+        private string DataFile(string Name)
+        {
+            return Path.Combine(m_sDataPath, Name.TrimStart('\\').Replace('\\', Path.DirectorySeparatorChar));
         }
 
         private static bool SameGuid(string A, string B)
@@ -184,7 +281,9 @@ namespace BaseCampWebServices
                 oRoot.SetAttribute("zipped", bZipped.ToString());
                 XmlElement oFiles = Add(oRoot, "Files", null);
                 string sFolder = ApplicationFolder(oApplication);
-                foreach (string sFile in Directory.Exists(sFolder) ? Directory.GetFiles(sFolder, "*", SearchOption.AllDirectories) : new string[0])
+                // The PK versions' folders (pk<N>) are no application files: the PK methods serve them.
+                foreach (string sFile in (Directory.Exists(sFolder) ? Directory.GetFiles(sFolder, "*", SearchOption.AllDirectories) : new string[0])
+                    .Where(f => !f.Substring(sFolder.Length).Split(Path.DirectorySeparatorChar).Any(d => Regex.IsMatch(d, @"^pk\d+$", RegexOptions.IgnoreCase))))
                 {
                     long lSize = new FileInfo(sFile).Length;
                     XmlElement oFile = Add(oFiles, "file", null);
@@ -227,7 +326,7 @@ namespace BaseCampWebServices
         /// </summary>
         private byte[] FileChunk(string FileName, int Index)
         {
-            byte[] bData = FileName.Split('|').SelectMany(f => File.ReadAllBytes(Path.Combine(m_sDataPath, f.TrimStart('\\').Replace('\\', Path.DirectorySeparatorChar)))).ToArray();
+            byte[] bData = FileName.Split('|').SelectMany(f => File.ReadAllBytes(DataFile(f))).ToArray();
             int iOffset = (Index - 1) * CHUNK_SIZE;
             byte[] bChunk = new byte[Math.Max(0, Math.Min(CHUNK_SIZE, bData.Length - iOffset))];
             Array.Copy(bData, Math.Min(iOffset, bData.Length), bChunk, 0, bChunk.Length);

@@ -69,7 +69,7 @@ namespace ZALDETIA.Autoloader.Tests
         {
             int port = SoapService.FreePort();
             Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
-            WriteConfig(port, " GlobalCacheLocation=\"" + Path.Combine(m_sRoot, "cache") + "\"");
+            WriteConfig(port, " GlobalCacheLocation=\"" + Path.Combine(m_sRoot, "cache") + "\" WebHostingServer=\"http://127.0.0.1:" + port + "\"");
             foreach (string file in new[] { "BlankBraberen.sdf", "DBSchemaUpdater.xml" })
                 File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, file), Path.Combine(m_sRoot, file));
             using (HttpListener listener = StartWebServices(port, serverContent, zipped))
@@ -114,30 +114,68 @@ namespace ZALDETIA.Autoloader.Tests
             Assert.Contains("<File name=\"\\a.txt\" basepath=\"\\Braberen\" status=\"closed\"", File.ReadAllText(Path.Combine(m_sRoot, "AutoloaderManifest.xml")));
         }
     
+        /// <summary>A zip holding one file of the given name and text.</summary>
+        private static void WriteZip(string path, string entry, string text)
+        {
+            Directory.CreateDirectory(Path.GetDirectoryName(path));
+            using (Ionic.Zip.ZipFile zip = new Ionic.Zip.ZipFile())
+            {
+                zip.AddEntry(entry, text);
+                zip.Save(path);
+            }
+        }
+
+        /// <summary>The server's configurator Doors, the Autoloader's own, at version 4 and PK version 12.</summary>
+        private void ServeConfigurator()
+        {
+            Directory.CreateDirectory(m_sData);
+            File.WriteAllText(Path.Combine(m_sData, "Configurators.xml"), "<Configurators><Configurator ID=\"" + AutoloaderLib.AutoloaderLib.CONFIGURATOR_ID
+                + "\" Name=\"Doors\" VersionID=\"" + Guid.NewGuid() + "\" Version=\"4\" WorkingPath=\"Configurators\\DR\" PKVersion=\"12\" SecondaryName=\"\" SecondaryClass=\"\" /></Configurators>");
+        }
+
+        /// <summary>An attribute of the manifest's element at path.</summary>
+        private string Manifest(string path, string attribute)
+        {
+            System.Xml.XmlDocument manifest = new System.Xml.XmlDocument();
+            manifest.Load(Path.Combine(m_sRoot, "AutoloaderManifest.xml"));
+            return ((System.Xml.XmlElement)manifest.SelectSingleNode("/AutoloaderManifest/" + path)).GetAttribute(attribute);
+        }
+
         [Fact]
-        public void Run_WithUserAndPasswordOnly_AsTheSchedulerStartsIt_ComparesTheServersConfigurators_AndDownloads()
+        public void Run_WithUserAndPasswordOnly_AsTheSchedulerStartsIt_ComparesTheServersConfigurators_AndDownloadsThePK()
         {
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
             // Not run from a service, it reads the server's configurators too before the download: its own, which the
             // local database lacks, is listed in the manifest as new, to be fetched at its version and PK version. After the
-            // files the run gets that PK: it asks the server for the PK's brands, which the stand-in (serving no PK) refuses,
-            // so the run ends in error and the section stays open.
-            Directory.CreateDirectory(m_sData);
-            File.WriteAllText(Path.Combine(m_sData, "Configurators.xml"), "<Configurators><Configurator ID=\"" + AutoloaderLib.AutoloaderLib.CONFIGURATOR_ID
-                + "\" Name=\"Doors\" VersionID=\"" + Guid.Empty + "\" Version=\"4\" WorkingPath=\"Configurators\\DR\" PKVersion=\"12\" SecondaryName=\"\" SecondaryClass=\"\" /></Configurators>");
-            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred }, Run("secret", "new content", true, 1, new string[0]));
+            // files the run gets that PK: the main PK and the brand Acme of PK 12 (the server's folder of each), whose zips
+            // it downloads and unzips into the client folder's pk12, records the brands and the version, and closes the section.
+            ServeConfigurator();
+            File.WriteAllText(Path.Combine(m_sData, "Brands.xml"), "<Brands><Brand ID=\"3\" BackendName=\"Acme\" /><Brand ID=\"4\" BackendName=\"Other\" /></Brands>");
+            string pk = Path.Combine(m_sData, "Braberen", "Configurators", "DR", "pk12");
+            WriteZip(Path.Combine(pk, "pk12.zip"), "ParadigmPlus.db3", "main");
+            WriteZip(Path.Combine(pk, "Acme", "Acme12.zip"), "ParadigmPlus.db3", "acme");
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1, new string[0]));
             Assert.Equal("new content", File.ReadAllText(Path.Combine(m_sRoot, "Temp", "a.txt")));
-            System.Xml.XmlDocument manifest = new System.Xml.XmlDocument();
-            manifest.Load(Path.Combine(m_sRoot, "AutoloaderManifest.xml"));
-            System.Xml.XmlElement doors = (System.Xml.XmlElement)manifest.SelectSingleNode("/AutoloaderManifest/Configurators/ConfiguratorType[@name='Doors']");
-            Assert.Equal("New", doors.GetAttribute("action"));
-            Assert.Equal("open", ((System.Xml.XmlElement)doors.SelectSingleNode("Version[@newversion='4']")).GetAttribute("status"));
-            Assert.Equal("open", ((System.Xml.XmlElement)doors.SelectSingleNode("PKVersion[@newversion='12']")).GetAttribute("status"));
-            Assert.Equal("open", ((System.Xml.XmlElement)manifest.SelectSingleNode("/AutoloaderManifest/ProductKnowledge[@newversion='12']")).GetAttribute("status"));
+            Assert.Equal("main", File.ReadAllText(Path.Combine(m_sRoot, "Configurators", "DR", "pk12", "ParadigmPlus.db3")));
+            Assert.Equal("acme", File.ReadAllText(Path.Combine(m_sRoot, "Configurators", "DR", "pk12", "Acme", "ParadigmPlus.db3")));
+            Assert.Equal("New", Manifest("Configurators/ConfiguratorType[@name='Doors']", "action"));
+            Assert.Equal("closed", Manifest("ProductKnowledge[@newversion='12']", "status"));
             Assert.Contains("New configurator detected; new version: 4, old version: 0", Log());
-            Assert.Contains("Getting PK version 12 failed: Unknown web method GetBrandVersions", Log());
+            AutoloaderLib.AutoloaderLib local = new AutoloaderLib.AutoloaderLib(m_sRoot);
+            Assert.Equal(12, local.GetCurrentPKVer(new Guid(AutoloaderLib.AutoloaderLib.CONFIGURATOR_ID)));
+            Assert.Equal(new[] { "0:", "3:Acme" }, local.GetLocalBrandVersions(0, 12).Select(b => b.BrandID + ":" + b.BrandName).OrderBy(b => b));
         }
-    
+
+        [Fact]
+        public void Run_WithAPKVersionTheServerHasNoFilesFor_EndsInError_AndLeavesThePKSectionOpen()
+        {
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            ServeConfigurator();
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred }, Run("secret", "new content", true, 1, new string[0]));
+            Assert.Contains("Unable to retrieve PK information from the server for PK version 12", Log());
+            Assert.Equal("open", Manifest("ProductKnowledge[@newversion='12']", "status"));
+        }
+
         private AutoloaderStatus Status()
         {
             Autoloader autoloader = m_oAutoloader;
