@@ -229,7 +229,7 @@ namespace ZALDETIA.Contacts
                 
                 if (errorList != null)
                 {
-                    QuoteHeaderError.CreateQuoteHeaderError(msg, ErrorTypes.Other);
+                    errorList.Add(QuoteHeaderError.CreateQuoteHeaderError(msg, ErrorTypes.Other));
                 }
             }
 
