@@ -391,7 +391,7 @@ namespace BrataTec
             }
 
             childQuote.SetSpecialHeaderData("Ship to jobsite", "No");
-            AlvevioShared.UpdateCustomQuoteHeaderFieldValue(childQuote, "ShipToJobsite", "No");
+            AlvevioShared.UpdateCustomQuoteHeaderFieldValue(childQuote, "JobSiteDelivery", "No");
 
 
             // Now, for real - cleanup any left over line item masters with a quantity - this is necessary for the bug were we get left
