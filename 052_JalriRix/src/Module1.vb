@@ -55,6 +55,7 @@ Public Module Module1
             Next
             If n.HasChildNodes Then addConfigSettings(n, True)
         Next
+        configPrefix.RemoveAt(configPrefix.Count - 1)
     End Sub
 
     Public Function getDebugFlag() As Boolean
