@@ -62,6 +62,7 @@ namespace ZALDETIA.SchedulerNET
                     addConfigSettings(childNode, true);
                 }
             }
+            configPrefix.RemoveAt(configPrefix.Count - 1);
         }
 
         /// <summary>
