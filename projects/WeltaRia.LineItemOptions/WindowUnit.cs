@@ -2,7 +2,7 @@ using System;
 
 namespace WeltaRia.LineItemOptions
 {
-    /// <summary>One window (or subunit) of the unit configuration, with its neighbours' numbers.</summary>
+    /// <summary>One window (or subunit) of the unit configuration, with its neighbours' numbers (a text its node lacks is empty, as the window data rows read it).</summary>
     public class WindowUnit
     {
         public int WindowNumber { get; set; }
@@ -12,17 +12,17 @@ namespace WeltaRia.LineItemOptions
         public double Width { get; set; }
         public double Height { get; set; }
         public double StartX { get; set; }
-        public string ProductType { get; set; }
-        public string SeriesID { get; set; }
-        public string WindowLocation { get; set; }
-        public string ShortDescription { get; set; }
-        public string Facing { get; set; }
-        public string WindowType { get; set; }
+        public string ProductType { get; set; } = string.Empty;
+        public string SeriesID { get; set; } = string.Empty;
+        public string WindowLocation { get; set; } = string.Empty;
+        public string ShortDescription { get; set; } = string.Empty;
+        public string Facing { get; set; } = string.Empty;
+        public string WindowType { get; set; } = string.Empty;
         public string VisualIndicator { get; set; }
         public int NumberOfUnits { get; set; }
         public int SubUnitNumber { get; set; }
-        public string SubUnitType { get; set; }
-        public string SubUnitName { get; set; }
+        public string SubUnitType { get; set; } = string.Empty;
+        public string SubUnitName { get; set; } = string.Empty;
         public string WindowsetBackendName { get; set; }
         public string WindowsetDisplayName { get; set; }
         public int LeftWindow { get; set; }
