@@ -15,10 +15,7 @@ namespace ZALDETIA.GlobalChanges
         /// <summary>Where the workflow runs from; the test harness sets it for an edit's new items.</summary>
         public GlobalChangesContext GlobalChangesContext { get; set; }
 
-        /// <summary>
-        /// How the test harness makes a configurator for a line (line, product change). The workflow changes the quote's
-        /// preferences only (GlobalChangesAfterEditWorkflowForNonAssessment), so it makes none.
-        /// </summary>
+        /// <summary>How the test harness makes a configurator for a line (line, product change): the global changes after an edit run through it.</summary>
         public Func<clsLineItemMaster, bool, WeltaRia.IConfigurator> CreateConfiguratorFromTestHarness { get; set; }
     }
 }
