@@ -8,10 +8,13 @@ namespace ZALDETIA.HelperClasses
     /// <summary>The quote repricing 293's EditItemShared runs after its line changes.</summary>
     public static class PricingHelper
     {
-        /// <summary>A customer discount is applied to the quote's lines unless the quote is read-only (or reordered by a user who may not).</summary>
+        /// <summary>
+        /// A customer discount is applied to the quote's lines unless none is known (negative, as the client's header gives it),
+        /// the quote is read-only or it is reordered by a user who may not.
+        /// </summary>
         public static bool CanUpdateQuoteDiscount(float customerDiscount, clsQuotation quote, clsApplicationObject appObject, bool reOrderQuote = true)
         {
-            return quote != null && !quote.ReadOnly && reOrderQuote;
+            return customerDiscount >= 0 && quote != null && !quote.ReadOnly && reOrderQuote;
         }
 
         /// <summary>Reprices the brand's lines at the quote's margin, each between the margin hooks.</summary>
