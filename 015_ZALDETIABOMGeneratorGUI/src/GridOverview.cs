@@ -281,7 +281,7 @@ namespace ZALDETIA.BOMGenerator.GUI
                                                 // passes each of them on.
                                                 Dictionary<BOMRuleCategories, string[]> oUserDataRules = (Dictionary<BOMRuleCategories, string[]>)oTempAssembly.UserData;
                                                 string[] strRules = null;
-                                                strRules = oUserDataRules[BOMRuleCategories.Exclusion];
+                                                strRules = oUserDataRules[BOMRuleCategories.AssemblyExclusion];
                                                 // Each category with rules adds a header line, a
                                                 // blank line and one "+ " line per rule. For rules
                                                 // "A" and "B" the cell becomes "--Assembly Exclusion
@@ -333,10 +333,10 @@ namespace ZALDETIA.BOMGenerator.GUI
                                                 string[] strRules = null;
 
                                                 // An assembly instruction reads the
-                                                // InstructionExclusion and InstructionValue keys,
+                                                // AssemblyInstructionExclusion and AssemblyInstructionValue keys,
                                                 // not the assembly keys, so its UserData needs both
                                                 // of them.
-                                                strRules = oUserDataRules[BOMRuleCategories.InstructionExclusion];
+                                                strRules = oUserDataRules[BOMRuleCategories.AssemblyInstructionExclusion];
                                                 if (strRules.Length > 0)
                                                 {
 
@@ -355,7 +355,7 @@ namespace ZALDETIA.BOMGenerator.GUI
                                                     }
                                                 }
 
-                                                strRules = oUserDataRules[BOMRuleCategories.InstructionValue];
+                                                strRules = oUserDataRules[BOMRuleCategories.AssemblyInstructionValue];
                                                 if (strRules.Length > 0)
                                                 {
                                                     if (this.dgvMainGrid.Rows[iRows].Cells[iCols].Value != null)
@@ -454,7 +454,7 @@ namespace ZALDETIA.BOMGenerator.GUI
                                                 // exclusion, part ID, value, warehouse location. The
                                                 // cell text follows the same order, and UserData on
                                                 // a part needs all four keys.
-                                                strRules = oUserDataRules[BOMRuleCategories.PartAssignPartID];
+                                                strRules = oUserDataRules[BOMRuleCategories.PartCode];
                                                 if(strRules.Length > 0)
                                                 {
                                                     if (this.dgvMainGrid.Rows[iRows].Cells[iCols].Value != null)
@@ -490,7 +490,7 @@ namespace ZALDETIA.BOMGenerator.GUI
                                                     }
                                                 }
 
-                                                strRules = oUserDataRules[BOMRuleCategories.PartWhseLocation];
+                                                strRules = oUserDataRules[BOMRuleCategories.PartWarehouseLocation];
                                                 if (strRules.Length > 0)
                                                 {
                                                     if (this.dgvMainGrid.Rows[iRows].Cells[iCols].Value != null)

@@ -112,8 +112,8 @@ namespace ZALDETIA.BOMGenerator.GUI
                         // Each item gets its own dictionary as UserData. Reusing one instance
                         // would make every item share the same comments.
                         dRuleComments = new Dictionary<BOMRuleCategories, string[]>();
-                        dRuleComments.Add(BOMRuleCategories.Assembly,
-                            AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, null, null, null, sPTempIDs, BOMRuleCategories.Assembly));
+                        dRuleComments.Add(BOMRuleCategories.AssemblyExclusion,
+                            AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, null, null, null, sPTempIDs, BOMRuleCategories.AssemblyExclusion));
                         oATempAssignment.UserData = dRuleComments;
 
                         oATempAssignment.AssignedInstructions = AHC.GetInheritedAssemblyInstructions(oPTempAssignment, oATempAssignment, true);
@@ -131,10 +131,10 @@ namespace ZALDETIA.BOMGenerator.GUI
                             oTemp[oATempAssignment.ID].AssignedInstructions.Add((Instruction)oITempAssignment.Clone(), false);
 
                             dRuleComments = new Dictionary<BOMRuleCategories, string[]>();
-                            dRuleComments.Add(BOMRuleCategories.Instruction,
-                                AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, null, oITempAssignment, null, sPTempIDs, BOMRuleCategories.Instruction));
-                            dRuleComments.Add(BOMRuleCategories.InstructionText,
-                                AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, null, oITempAssignment, null, sPTempIDs, BOMRuleCategories.InstructionText));
+                            dRuleComments.Add(BOMRuleCategories.AssemblyInstructionExclusion,
+                                AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, null, oITempAssignment, null, sPTempIDs, BOMRuleCategories.AssemblyInstructionExclusion));
+                            dRuleComments.Add(BOMRuleCategories.AssemblyInstructionValue,
+                                AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, null, oITempAssignment, null, sPTempIDs, BOMRuleCategories.AssemblyInstructionValue));
                             oITempAssignment.UserData = dRuleComments;
                         }
                         foreach (RoutingCode oRTempAssignment in oATempAssignment.AssignedRoutingCodes)
@@ -142,8 +142,8 @@ namespace ZALDETIA.BOMGenerator.GUI
                             oTemp[oATempAssignment.ID].AssignedRoutingCodes.Add((RoutingCode)oRTempAssignment.Clone(), false);
 
                             dRuleComments = new Dictionary<BOMRuleCategories, string[]>();
-                            dRuleComments.Add(BOMRuleCategories.RoutingCode,
-                                AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, null, null, oRTempAssignment, sPTempIDs, BOMRuleCategories.RoutingCode));
+                            dRuleComments.Add(BOMRuleCategories.RoutingCodeExclusion,
+                                AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, null, null, oRTempAssignment, sPTempIDs, BOMRuleCategories.RoutingCodeExclusion));
                             oRTempAssignment.UserData = dRuleComments;
                         }
 
@@ -152,14 +152,14 @@ namespace ZALDETIA.BOMGenerator.GUI
                             oTemp[oATempAssignment.ID].AssignedParts.Add((Part)oPTempItemInAssignment.Clone(), false);
 
                             dRuleComments = new Dictionary<BOMRuleCategories, string[]>();
-                            dRuleComments.Add(BOMRuleCategories.Part,
-                                AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, oPTempItemInAssignment, null, null, sPTempIDs, BOMRuleCategories.Part));
-                            dRuleComments.Add(BOMRuleCategories.PartQuantity,
-                                AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, oPTempItemInAssignment, null, null, sPTempIDs, BOMRuleCategories.PartQuantity));
-                            dRuleComments.Add(BOMRuleCategories.ChildAssemblyQty,
-                                AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, oPTempItemInAssignment, null, null, sPTempIDs, BOMRuleCategories.ChildAssemblyQty));
-                            dRuleComments.Add(BOMRuleCategories.PartDescription,
-                                AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, oPTempItemInAssignment, null, null, sPTempIDs, BOMRuleCategories.PartDescription));
+                            dRuleComments.Add(BOMRuleCategories.PartExclusion,
+                                AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, oPTempItemInAssignment, null, null, sPTempIDs, BOMRuleCategories.PartExclusion));
+                            dRuleComments.Add(BOMRuleCategories.PartCode,
+                                AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, oPTempItemInAssignment, null, null, sPTempIDs, BOMRuleCategories.PartCode));
+                            dRuleComments.Add(BOMRuleCategories.PartValue,
+                                AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, oPTempItemInAssignment, null, null, sPTempIDs, BOMRuleCategories.PartValue));
+                            dRuleComments.Add(BOMRuleCategories.PartWarehouseLocation,
+                                AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, oPTempItemInAssignment, null, null, sPTempIDs, BOMRuleCategories.PartWarehouseLocation));
                             oPTempItemInAssignment.UserData = dRuleComments;
 
                             // Part instructions are loaded only after the part clone exists in
@@ -175,10 +175,10 @@ namespace ZALDETIA.BOMGenerator.GUI
                                 oTemp[oATempAssignment.ID].AssignedParts[oPTempItemInAssignment.ID].AssignedInstructions.Add((Instruction)oIAInPTempAssignment.Clone(), false);
 
                                 dRuleComments = new Dictionary<BOMRuleCategories, string[]>();
-                                dRuleComments.Add(BOMRuleCategories.InstructionExport,
-                                    AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, oPTempItemInAssignment, oIAInPTempAssignment, null, sPTempIDs, BOMRuleCategories.InstructionExport));
-                                dRuleComments.Add(BOMRuleCategories.InstructionToPartOverride,
-                                    AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, oPTempItemInAssignment, oIAInPTempAssignment, null, sPTempIDs, BOMRuleCategories.InstructionToPartOverride));
+                                dRuleComments.Add(BOMRuleCategories.PartInstructionExclusion,
+                                    AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, oPTempItemInAssignment, oIAInPTempAssignment, null, sPTempIDs, BOMRuleCategories.PartInstructionExclusion));
+                                dRuleComments.Add(BOMRuleCategories.PartInstructionValue,
+                                    AHC.GetAllSimpleRuleComments(oPTempAssignment, oATempAssignment, oPTempItemInAssignment, oIAInPTempAssignment, null, sPTempIDs, BOMRuleCategories.PartInstructionValue));
                                 oIAInPTempAssignment.UserData = dRuleComments;
                             }
                         }
