@@ -7,11 +7,11 @@ namespace ZALDETIA.HelperClasses
     /// <summary>What the client does to a quote before its service orders or copies are made from it (166, 071).</summary>
     public static class QuoteServiceOrderHelper
     {
-        /// <summary>Limits the quote's lines to the brands the user may use (all when the user has access to every brand).</summary>
+        /// <summary>Limits the quote's lines to the brands the user may use (none, null, when the user has access to every brand: the configurator then loads them all).</summary>
         public static void ApplyBrandFiltering(clsApplicationObject appObject, clsQuotation quote)
         {
             appObject.LocalDataAccess.GetUserBrandAccess(appObject.User.UserID, out bool hasAllBrandAccess, out List<int> brandsAllowed);
-            quote.BrandsAllowed = hasAllBrandAccess ? new List<int>() : brandsAllowed;
+            quote.BrandsAllowed = hasAllBrandAccess ? null : brandsAllowed;
         }
 
         /// <summary>The copied template is saved as a template child quote.</summary>
