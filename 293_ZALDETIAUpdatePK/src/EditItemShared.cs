@@ -1142,6 +1142,7 @@ namespace ZALDETIA.UpdatePK
 						if (window.ShowDialog(m_oParentControl) == System.Windows.Forms.DialogResult.OK && !lim.IsLocked && !lim.MissingPK && !form.QuoteOrdered)
 						{
 							Cursor.Current = Cursors.WaitCursor;
+							success = true;
 							if (form.UpdateQuoteStatus)
 							{
 								SpecialOrderHelper.UpdateQuoteAfterEngineering(quote, m_oAppObject);
