@@ -20,8 +20,8 @@ namespace TormeVex.Quotation
             get { return LineItemMasters.Count == 0 ? LineNumberSeed : LineItemMasters.Max(master => master.Number) + LineNumberSeed; }
         }
 
-        /// <summary>The brands lines of this quote may be made of; empty for all.</summary>
-        public List<int> BrandsAllowed { get; set; } = new List<int>();
+        /// <summary>The brands lines of this quote may be made of; null for all (as the configurator reads it).</summary>
+        public List<int> BrandsAllowed { get; set; }
 
         /// <summary>The shipping address the quote ships to.</summary>
         public ClientShippingInfo ShippingInfo { get; set; }
