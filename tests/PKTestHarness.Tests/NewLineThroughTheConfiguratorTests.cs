@@ -150,9 +150,6 @@ namespace PKTestHarness.Tests
                 var quote = (clsQuotation)typeof(FormNewTestHarness).GetField("oQuote", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
                 clsLineItem line = quote.LineItemMasters.Cast<clsLineItemMaster>().Single().LineItems[0];
                 Assert.Equal("<SpecialOrder />", line.ExtraData);
-                // Its discounts and pricing modifiers as the server's load gives them (a new line has none: the report says why).
-                line.Discounts = new TormeVex.NameValue.clsNameValueVisibleList();
-                line.PricingModifiers = new TormeVex.NameValue.clsNameValueVisibleList();
                 Assert.Equal(new[] { "Discount" }, Click(form, "DiscountButton", f => DialogResult.OK));
             }
         }

@@ -47,6 +47,8 @@ namespace TormeVex.Quotation
             ExtraFields[0] = read.ExtraFields[0];
             ExtraFields[1] = read.ExtraFields[1];
             POLineItem = read.POLineItem;
+            foreach (string name in clsLineItemMaster.LineItemMods)
+                typeof(clsLineItem).GetProperty(name).SetValue(this, typeof(clsLineItem).GetProperty(name).GetValue(read));
             LineItems.Clear();
             LineItems.AddRange(read.LineItems);
         }

@@ -74,7 +74,7 @@ namespace TormeVex.Quotation
         public string DealerMiscTaxable { get; set; }
         public bool SpecialOrderApprovalSaved { get; set; }
         public List<TormeVex.NameValue.DiscountCode> DiscountCodes { get; set; }
-        public NameValue.clsNameValueVisibleList PricingModifiers { get; set; }
+        public NameValue.clsNameValueVisibleList PricingModifiers { get; set; } = new NameValue.clsNameValueVisibleList();
 
         public AssemblyTypes AssemblyType { get; set; }
         public LineItemRetentionList Retentions { get; set; }
@@ -194,9 +194,9 @@ namespace TormeVex.Quotation
         public string UnitDrawingHashCode { get; set; }
         public int UnitDrawingHashCheckDigit { get; set; }
         public List<string> ManagedAccessoryCodeList { get; set; }
-        public NameValue.clsNameValueVisibleList Discounts { get; set; }
-        public NameValue.clsNameValueVisibleList CostMods { get; set; }
-        public NameValue.clsNameValueVisibleList PricingModifiersCustomer { get; set; }
+        public NameValue.clsNameValueVisibleList Discounts { get; set; } = new NameValue.clsNameValueVisibleList();
+        public NameValue.clsNameValueVisibleList CostMods { get; set; } = new NameValue.clsNameValueVisibleList();
+        public NameValue.clsNameValueVisibleList PricingModifiersCustomer { get; set; } = new NameValue.clsNameValueVisibleList();
         public System.IO.MemoryStream SerializedDrawingPrimes { get; set; }
         public byte[] SpecialUnitDrawingNative { get; set; }
         public string SpecialOrderBOM { get; set; }

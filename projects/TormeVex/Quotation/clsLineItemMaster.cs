@@ -106,7 +106,7 @@ namespace TormeVex.Quotation
 
         /// <summary>
         /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields as attributes (its drawing's primes in base64), a
-        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its prices, drawing and BOM
+        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its prices, modifiers, discounts, drawing and BOM
         /// too, its sub-lines nested) and nested sub-lines.
         /// </summary>
         public string GetSerialization()
@@ -169,6 +169,10 @@ namespace TormeVex.Quotation
                 object value = typeof(clsLineItem).GetProperty(name).GetValue(item);
                 element.SetAttribute(name, value is bool ? XmlConvert.ToString((bool)value) : XmlConvert.ToString((double)value));
             }
+            foreach (string name in LineItemMods)
+            {
+                element.SetAttribute(name, ((NameValue.clsNameValueVisibleList)typeof(clsLineItem).GetProperty(name).GetValue(item)).GetSerialization(name.StartsWith("PricingModifiers")));
+            }
             WriteDrawing(element, item.SerializedDrawingPrimes);
             if (!string.IsNullOrEmpty(item.BOMXML))
             {
@@ -189,6 +193,9 @@ namespace TormeVex.Quotation
         private static readonly string[] LineItemPrices = { "DealerPrice", "CustomerPrice", "ListPrice", "CustomerListPrice", "ManufacturerPrice",
             "DealerExtendedPrice", "CustomerExtendedPrice", "OriginalDealerPrice", "OriginalCustomerPrice", "OriginalListPrice",
             "OverrideDealerPrice", "OverrideCustomerPrice", "OverrideDealerDiscount" };
+
+        /// <summary>The line item's price modifiers (with their override types), customer price modifiers, discounts and cost modifiers.</summary>
+        internal static readonly string[] LineItemMods = { "PricingModifiers", "PricingModifiersCustomer", "Discounts", "CostMods" };
 
         private static void WriteDrawing(XmlElement element, MemoryStream drawing)
         {
@@ -267,6 +274,11 @@ namespace TormeVex.Quotation
                 PropertyInfo price = typeof(clsLineItem).GetProperty(name);
                 string value = element.GetAttribute(name);
                 price.SetValue(item, price.PropertyType == typeof(bool) ? (object)XmlConvert.ToBoolean(value) : XmlConvert.ToDouble(value));
+            }
+            foreach (string name in LineItemMods)
+            {
+                if (element.HasAttribute(name))
+                    ((NameValue.clsNameValueVisibleList)typeof(clsLineItem).GetProperty(name).GetValue(item)).LoadSerialization(element.GetAttribute(name), name.StartsWith("PricingModifiers"));
             }
             item.SerializedDrawingPrimes = ReadDrawing(element);
             if (element.HasAttribute("BOMXML"))

@@ -1,0 +1,28 @@
+using TormeVex.NameValue;
+using TormeVex.Quotation;
+using Xunit;
+
+namespace TormeVex.Tests
+{
+    public class LineItemCrossingTests
+    {
+        [Fact]
+        public void ALineBackFromTheConfiguratorKeepsItsModifiersAndDiscounts()
+        {
+            clsLineItem line = new clsLineItem();
+            line.PricingModifiers.Add(new clsNameValueVisible("Base Price", "120", true) { ModOverrideType = PriceModOverrideType.ManualOverride });
+            line.Discounts.Add(new clsNameValueVisible("Spring", "-12", false));
+
+            // As 016's UpdateLineItem takes the line back from the configurator's domain: a new line loaded from its serialization.
+            clsLineItem back = new clsLineItem();
+            back.LoadSerialization(line.GetSerialization());
+
+            clsNameValueVisible mod = Assert.Single(back.PricingModifiers);
+            Assert.Equal(("Base Price", "120", PriceModOverrideType.ManualOverride), (mod.Name, mod.Value, mod.ModOverrideType));
+            clsNameValueVisible discount = Assert.Single(back.Discounts);
+            Assert.Equal(("Spring", "-12", false), (discount.Name, discount.Value, discount.Visible));
+            Assert.Empty(back.PricingModifiersCustomer);
+            Assert.Empty(back.CostMods);
+        }
+    }
+}
