@@ -51,7 +51,6 @@ namespace ZALDETIA.QuoteManagement.CopyQuote
             copy.ReadOnly = false;
             copy.PIT = new PersonalInfoTag { gUserID = appObject.User.UserID, gMachineID = appObject.User.MachineID };
             copy.CreationDate = DateTime.Now;
-            copy.QuoteNumber = copy.UserQuoteNumber = string.Empty;
             if (options != null)
             {
                 if (options.LineItemMastersToCopy != null)

@@ -20,14 +20,15 @@ namespace TormeVex.Quotation
 
         /// <summary>
         /// A new quote of the given kind made from this one: its lines are copies with new IDs, each
-        /// pointing at the line it came from (SourceLineItemMaster, SourceLineItem), and this quote
-        /// is its parent.
+        /// pointing at the line it came from (SourceLineItemMaster, SourceLineItem), this quote is its
+        /// parent, and it has no quote number yet (the server draws one where it is empty).
         /// </summary>
         public clsQuotation CreateChildQuote(ChildQuoteTypes childType, bool deepClone)
         {
             clsQuotation child = SmartClone(true, deepClone);
             child.QuotationID = Guid.NewGuid();
             child.ChildType = childType;
+            child.QuoteNumber = string.Empty;
             child.ParentQuotes = new QuoteRelationShipList();
             child.ChildQuotes = new QuoteRelationShipList();
             child.ParentQuotes.Add(new QuoteRelationShip { ParentID = QuotationID, ChildID = child.QuotationID, ParentQuoteNumber = QuoteNumber, ChildType = childType });

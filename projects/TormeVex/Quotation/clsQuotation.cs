@@ -26,7 +26,8 @@ namespace TormeVex.Quotation
         public PersonalInfoTag PIT { get; set; } = new PersonalInfoTag();
 
         public string QuotationName { get; set; }
-        public string UserQuoteNumber { get; set; }
+        /// <summary>The quote's number under the name the server's save and load and the local store's reader use: QuoteNumber.</summary>
+        public string UserQuoteNumber { get { return QuoteNumber; } set { QuoteNumber = value; } }
         public string QuoteNumber { get; set; }
         public QuoteStatus Status { get; set; }
         public QuoteLocations Location { get; set; }
