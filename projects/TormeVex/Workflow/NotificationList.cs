@@ -33,9 +33,10 @@ namespace TormeVex
         /// <summary>Moves each notification whose ParentID is another's NotificationID under that one.</summary>
         public void BuildTree()
         {
-            foreach (Notification child in ToArray())
+            Notification[] all = ToArray();
+            foreach (Notification child in all)
             {
-                Notification parent = Find(n => n != child && n.NotificationID == child.ParentID);
+                Notification parent = Array.Find(all, n => n != child && n.NotificationID == child.ParentID);
                 if (child.ParentID != Guid.Empty && parent != null)
                 {
                     Remove(child);
@@ -44,11 +45,20 @@ namespace TormeVex
             }
         }
 
-        /// <summary>Brings every child notification up into this list, so that the list holds them all.</summary>
+        /// <summary>
+        /// Brings every child notification up into this list, so that the list holds them all, each
+        /// recording the notification that triggered it and that one's task, as BuildTree and the
+        /// stored notifications read them.
+        /// </summary>
         public void UnbuildTree()
         {
             for (int i = 0; i < Count; i++)
             {
+                foreach (Notification child in this[i].NotificationList)
+                {
+                    child.ParentID = this[i].NotificationID;
+                    child.TriggeringTaskID = this[i].AffectedTaskID;
+                }
                 AddRange(this[i].NotificationList);
                 this[i].NotificationList.Clear();
             }

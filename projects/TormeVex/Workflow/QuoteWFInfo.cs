@@ -13,11 +13,22 @@ namespace TormeVex
         public QuoteTaskList TasksToDelete { get; set; } = new QuoteTaskList();
         public List<int> GroupIDs { get; set; } = new List<int>();
 
-        /// <summary>Points each link's tasks at the quote's task objects with the same IDs.</summary>
+        /// <summary>
+        /// Points each link's tasks at the quote's task objects with the same IDs. A link loaded from the
+        /// server holds only its tasks' row IDs (Instance): it is joined to those tasks, and each task
+        /// records the other's TaskID, as a link made in the program is.
+        /// </summary>
         public void UpdateLinks()
         {
             foreach (QuoteWFLink link in TaskLinks)
             {
+                if (link.ParentTask == null && link.ChildTask == null)
+                {
+                    link.ParentTask = Tasks.GetTaskByInstance(link.ParentID);
+                    link.ChildTask = Tasks.GetTaskByInstance(link.ChildID);
+                    link.ParentTask.ChildTasks.Add(link.ChildTask.TaskID);
+                    link.ChildTask.ParentTasks.Add(link.ParentTask.TaskID);
+                }
                 if (link.ParentTask != null)
                     link.ParentTask = Tasks.Find(t => t.TaskID == link.ParentTask.TaskID) ?? link.ParentTask;
                 if (link.ChildTask != null)
