@@ -16,7 +16,11 @@ namespace TormeVex.Quotation
         public CanceledStatus Canceled { get; set; }
         public double DealerPrice { get; set; }
         public double CustomerPrice { get; set; }
-        public LineItemExtraData ExtraDataClass { get; } = new LineItemExtraData();
+        /// <summary>The stored extra data's named fields (ExtraDataNative's), or those added since; empty when it has none.</summary>
+        public LineItemExtraData ExtraDataClass
+        {
+            get { return m_oExtraDataClass; }
+        }
         public bool Backordered { get; set; }
         public ProductionStatus productionStatus { get; set; }
         public int LeadTime { get; set; }
@@ -82,8 +86,37 @@ namespace TormeVex.Quotation
             get { return SerializedDrawingPrimes == null ? null : Zip.ZipData(SerializedDrawingPrimes.ToArray()); }
             set { SerializedDrawingPrimes = value == null ? null : new System.IO.MemoryStream(Zip.UnZipDataByte(value)); }
         }
-        /// <summary>The line's extra data XML, zipped.</summary>
-        public byte[] ExtraDataNative { get; set; }
+        private byte[] m_abExtraDataNative;
+        private LineItemExtraData m_oExtraDataClass = new LineItemExtraData();
+
+        /// <summary>The line's extra data XML, zipped; setting it reads ExtraDataClass from it.</summary>
+        public byte[] ExtraDataNative
+        {
+            get { return m_abExtraDataNative; }
+            set { m_abExtraDataNative = value; m_oExtraDataClass = ReadExtraData(value); }
+        }
+
+        /// <summary>
+        /// The fields in the first CDATA section of the extra data's extrafields element: each clsnamevalue element's name
+        /// and value elements' Value attributes (as 155's export reads them); none where it is not XML.
+        /// </summary>
+        private static LineItemExtraData ReadExtraData(byte[] native)
+        {
+            LineItemExtraData extraData = new LineItemExtraData();
+            System.Xml.XmlDocument doc = new System.Xml.XmlDocument();
+            try
+            {
+                doc.LoadXml(native == null ? "<extradata/>" : Zip.UnZipData(native));
+                System.Xml.XmlCDataSection cdata = doc.DocumentElement["extrafields"]?.ChildNodes.OfType<System.Xml.XmlCDataSection>().FirstOrDefault();
+                doc.LoadXml(cdata == null ? "<extrafields/>" : cdata.Value);
+                foreach (System.Xml.XmlElement field in doc.DocumentElement.SelectNodes("clsnamevalue"))
+                    extraData.ExtraFields.Add(new TormeVex.NameValue.clsNameValue(field["name"]?.GetAttribute("Value"), field["value"]?.GetAttribute("Value")));
+            }
+            catch (System.Xml.XmlException)
+            {
+            }
+            return extraData;
+        }
         public ChargeList InstallationCharges { get; set; } = new ChargeList();
         public bool OverrideCustomerPrice { get; set; }
 
