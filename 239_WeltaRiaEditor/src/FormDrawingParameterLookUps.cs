@@ -133,7 +133,7 @@ namespace WeltaRiaEditor
             // return at once so each row is not loaded in turn.
             m_IsLoadingLookupsList = true;
 
-            LookupTableUiHelper.LoadLookupTablesIntoGrid(m_oAppObject.DataAccess.GetRuleLookupTableNames(RuleLookupUseTypes.DrawingParameter, RuleLookupTypes.Dimensional),
+            LookupTableUiHelper.LoadLookupTablesIntoGrid(m_oAppObject.DataAccess.GetRuleLookupTableNames(RuleLookupUseTypes.DrawingParameter, RuleLookupTypes.Dimensional, 0),
                 dgLookUpTables, true, tableIdToSelect);
 
             m_IsLoadingLookupsList = false;
@@ -839,7 +839,7 @@ namespace WeltaRiaEditor
                 return;
             }
 
-            DoPaste(new GridCopyPasteEventArgs(dgLookUpColumns, GridControlTypes.DataGridView, GridCopyPasteFunctionTypes.Insert));
+            DoPaste(new GridCopyPasteEventArgs(dgLookUpColumns, GridControlTypes.DataGridView, GridCopyPasteFunctionTypes.InsertCopiedRows));
         }
 
         /// <summary>
@@ -861,7 +861,7 @@ namespace WeltaRiaEditor
             if (e.GridControlType == GridControlTypes.DataGridView)
             {
                 TormeVex.DataGridViewCopyPasteManager oManager = new TormeVex.DataGridViewCopyPasteManager();
-                oManager.PasteClipboard((System.Windows.Forms.DataGridView)e.GridControl, e.FuntionType == GridCopyPasteFunctionTypes.Insert);
+                oManager.PasteClipboard((System.Windows.Forms.DataGridView)e.GridControl, e.FuntionType == GridCopyPasteFunctionTypes.InsertCopiedRows);
             }
             EnableDisableAttributeGridActions();
         }

@@ -11,7 +11,7 @@ using WeltaRiaEditor.TemplatesLogicCore;
 
 namespace WeltaRiaEditor
 {
-    public partial class LookupTableExportWindow : Window
+    public partial class LookupTableExportWindow : System.Windows.Window
     {
         private RuleLookupUseTypes UseType { get; set; }
 

@@ -9,7 +9,7 @@ using Microsoft.Win32;
 
 namespace WeltaRiaEditor
 {
-    public partial class LookupTableImportWindow : Window
+    public partial class LookupTableImportWindow : System.Windows.Window
     {
 
         public LookupTableImportWindow()

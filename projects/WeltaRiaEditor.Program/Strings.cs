@@ -18,5 +18,7 @@ namespace WeltaRiaEditor
         internal const string SelectWindowSet = "Select a window set first.";
         internal const string ConfirmDeleteWindowSet = "Delete the window set \"{0}\"?";
         internal const string ConfirmDeleteWindow = "Delete the window \"{0}\"?";
+        // The drawing parameter lookups' caption where a column can't be removed (the BOM lookups' wording).
+        internal const string RemoveColumnPopupCaption = "Remove Column";
     }
 }

@@ -3,8 +3,9 @@ using System.Drawing;
 namespace WeltaRiaEditor.Properties
 {
     /// <summary>
-    /// The window set and window toolbar images FormMain's designer reads (no part holds them):
-    /// each a blank placeholder of the toolbar's size.
+    /// The window set and window toolbar images FormMain's designer reads, and the lookup grid's
+    /// and table notes' images of 239's drawing parameter lookups (no part holds them): each a
+    /// blank placeholder of the toolbar's size.
     /// </summary>
     internal static class Resources
     {
@@ -13,6 +14,10 @@ namespace WeltaRiaEditor.Properties
         internal static Bitmap XPCopy { get { return Blank(); } }
         internal static Bitmap XPDelete { get { return Blank(); } }
         internal static Bitmap XPEdit { get { return Blank(); } }
+        internal static Bitmap XPInsert { get { return Blank(); } }
         internal static Bitmap XPNew { get { return Blank(); } }
+        internal static Bitmap XPNoNotes { get { return Blank(); } }
+        internal static Bitmap XPNotes { get { return Blank(); } }
+        internal static Bitmap XPPaste { get { return Blank(); } }
     }
 }
