@@ -348,7 +348,7 @@ namespace FENMERO.UnitConfigurationDataAccess
 
                 // The container URL is scheme, host, root and container segment plus the token as
                 // the query string.
-                string containerUrl = uri.Scheme + @":\\" + uri.Host + uri.Segments[0] + uri.Segments[1] + "?" + tokenSignature;
+                string containerUrl = uri.Scheme + "://" + uri.Host + uri.Segments[0] + uri.Segments[1] + "?" + tokenSignature;
                 Uri clierntUri = new Uri(containerUrl);
                 _container = new CloudBlobContainer(clierntUri);
                 string rest = string.Empty;
