@@ -240,6 +240,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // The notification tree is flattened so that a lookup by NotificationID also finds
             // child notifications. BuildTree restores the tree after the rows are written.
             existingNotifications.UnbuildTree();
+            NotificationList allNotifications = new NotificationList();
+            allNotifications.AddRange(existingNotifications);
 
             foreach (DataRow dr in myDataSet1.Tables[0].Rows)
             {
@@ -303,9 +305,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                 myDataSet1.Tables[0].Rows.Add(dr);
             }
-            // The tree must be rebuilt, because the list was flattened before the rows were
-            // matched.
-            existingNotifications.BuildTree();
+            // The tree must be rebuilt over all the quote's notifications, because flattening
+            // took the triggered ones out of their parents before the rows were matched.
+            allNotifications.BuildTree();
 
             adapter.Update(myDataSet1, "Notifications");
         }
@@ -578,6 +580,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     info.Tasks = GetQuoteTasksForQuote(info.QuoteID, pplusConn);
                     info.TaskLinks = GetQuoteTaskLinksForQuote(info.QuoteID, pplusConn);
                     info.Steps = GetStepsForQuote(info.QuoteID, pplusConn);
+
+                    foreach (Notification n in info.Notifications)
+                        n.UpdateTaskReferences(info.Tasks);
 
                     // UpdateLinks runs after both Tasks and TaskLinks have been loaded.
                     info.UpdateLinks();
