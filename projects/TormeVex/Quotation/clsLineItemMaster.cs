@@ -178,6 +178,10 @@ namespace TormeVex.Quotation
             {
                 element.SetAttribute("BOMXML", item.BOMXML);
             }
+            if (item.ExtraDataNative != null)
+            {
+                element.SetAttribute("ExtraData", Convert.ToBase64String(item.ExtraDataNative));
+            }
             if (item.POLineItem != null)
             {
                 element.SetAttribute("BookDate", XmlConvert.ToString(item.POLineItem.BookDate, XmlDateTimeSerializationMode.RoundtripKind));
@@ -284,6 +288,10 @@ namespace TormeVex.Quotation
             if (element.HasAttribute("BOMXML"))
             {
                 item.BOMXML = element.GetAttribute("BOMXML");
+            }
+            if (element.HasAttribute("ExtraData"))
+            {
+                item.ExtraDataNative = Convert.FromBase64String(element.GetAttribute("ExtraData"));
             }
             if (element.HasAttribute("BookDate"))
             {

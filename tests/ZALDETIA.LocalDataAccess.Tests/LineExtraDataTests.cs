@@ -1,0 +1,29 @@
+using System;
+using TormeVex.Quotation;
+using Xunit;
+
+namespace ZALDETIA.LocalDataAccess.Tests
+{
+    /// <summary>A line item's extra data through the store's save and load of its quote.</summary>
+    public class LineExtraDataTests : IDisposable
+    {
+        private readonly LocalDatabase db = new LocalDatabase();
+
+        public void Dispose() { db.Dispose(); }
+
+        [Fact]
+        public void ASavedLineKeepsItsExtraData()
+        {
+            clsDataAccess access = db.Open();
+            clsQuotation quote = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.Open };
+            clsLineItemMaster line = new clsLineItemMaster(1);
+            line.LineItems.Add(new clsLineItem { ExtraData = "<extradata><extrafields><![CDATA[<clsnamevaluelist/>]]></extrafields></extradata>" });
+            quote.AddLineItemMaster(line);
+            Assert.True(access.AddSmartQuote(quote, db.UserID, false, null));
+
+            clsQuotation loaded = new clsQuotation { QuotationID = quote.QuotationID };
+            Assert.True(access.LoadQuote(ref loaded));
+            Assert.Equal(line.LineItems[0].ExtraData, loaded.LineItemMasters[0].LineItems[0].ExtraData);
+        }
+    }
+}
