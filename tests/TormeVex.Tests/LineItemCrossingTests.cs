@@ -7,11 +7,13 @@ namespace TormeVex.Tests
     public class LineItemCrossingTests
     {
         [Fact]
-        public void ALineBackFromTheConfiguratorKeepsItsModifiersAndDiscounts()
+        public void ALineBackFromTheConfiguratorKeepsItsPricesModifiersDiscountsAndBOM()
         {
             clsLineItem line = new clsLineItem();
             line.PricingModifiers.Add(new clsNameValueVisible("Base Price", "120", true) { ModOverrideType = PriceModOverrideType.ManualOverride });
             line.Discounts.Add(new clsNameValueVisible("Spring", "-12", false));
+            line.DealerPrice = 100.5;
+            line.BOMXML = "<BOM />";
 
             // As 016's UpdateLineItem takes the line back from the configurator's domain: a new line loaded from its serialization.
             clsLineItem back = new clsLineItem();
@@ -23,6 +25,7 @@ namespace TormeVex.Tests
             Assert.Equal(("Spring", "-12", false), (discount.Name, discount.Value, discount.Visible));
             Assert.Empty(back.PricingModifiersCustomer);
             Assert.Empty(back.CostMods);
+            Assert.Equal((100.5, "<BOM />"), (back.DealerPrice, back.BOMXML));
         }
     }
 }

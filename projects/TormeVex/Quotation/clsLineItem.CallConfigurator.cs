@@ -1,3 +1,4 @@
+using System.Linq;
 using System.Xml.Linq;
 
 namespace TormeVex.Quotation
@@ -47,8 +48,11 @@ namespace TormeVex.Quotation
             ExtraFields[0] = read.ExtraFields[0];
             ExtraFields[1] = read.ExtraFields[1];
             POLineItem = read.POLineItem;
-            foreach (string name in clsLineItemMaster.LineItemMods)
+            foreach (string name in clsLineItemMaster.LineItemPrices.Concat(clsLineItemMaster.LineItemMods))
                 typeof(clsLineItem).GetProperty(name).SetValue(this, typeof(clsLineItem).GetProperty(name).GetValue(read));
+            SerializedDrawingPrimes = read.SerializedDrawingPrimes;
+            BOMXML = read.BOMXML;
+            ExtraDataNative = read.ExtraDataNative;
             LineItems.Clear();
             LineItems.AddRange(read.LineItems);
         }

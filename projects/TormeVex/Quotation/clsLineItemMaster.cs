@@ -194,7 +194,7 @@ namespace TormeVex.Quotation
         }
 
         /// <summary>The line item's prices and price overrides that the serialization carries.</summary>
-        private static readonly string[] LineItemPrices = { "DealerPrice", "CustomerPrice", "ListPrice", "CustomerListPrice", "ManufacturerPrice",
+        internal static readonly string[] LineItemPrices = { "DealerPrice", "CustomerPrice", "ListPrice", "CustomerListPrice", "ManufacturerPrice",
             "DealerExtendedPrice", "CustomerExtendedPrice", "OriginalDealerPrice", "OriginalCustomerPrice", "OriginalListPrice",
             "OverrideDealerPrice", "OverrideCustomerPrice", "OverrideDealerDiscount" };
 
