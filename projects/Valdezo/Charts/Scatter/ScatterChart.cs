@@ -5,11 +5,11 @@ namespace Valdezo.Charts.Scatter
 {
 	public partial class ScatterChart
 	{
-		/// <summary>Copies the data into datapoint[column, row]; every two columns (X, Y) make a series.</summary>
+		/// <summary>Copies the data into datapoint[column, row]; every two columns (X, Y) make a series, and SeriesCount counts the columns, as the renderers' checks read it.</summary>
 		protected override void MapData(IValdezoData data)
 		{
 			datapoint = DataPoints(data);
-			this.SeriesCount = datapoint.GetLength(0) / 2;
+			this.SeriesCount = datapoint.GetLength(0);
 		}
 	}
 }
