@@ -325,7 +325,7 @@ namespace Valdezo.Charts.Bar
 					else
 						pt = new Point3DF(	(float)DetectXLog(cumulative),groupPt[i].X + start,0);															
 					// add the tool tip
-					DataPointLabel.Add(new DataPoint(pt,pt,columns[j],i,rows[i],j,(float)data[i,j],(float)data[i,j]/total*100.0f));
+					DataPointLabel.Add(new DataPoint(pt,pt,columns[j],j,rows[i],i,(float)data[i,j],(float)data[i,j]/total*100.0f));
 				}
 			}
 		}

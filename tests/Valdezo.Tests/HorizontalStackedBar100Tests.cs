@@ -1,0 +1,29 @@
+using System.Drawing;
+using System.Drawing.Imaging;
+using System.IO;
+using Valdezo.Data.DataSet;
+using Valdezo.Glib;
+using Valdezo.Glib.Container;
+using Valdezo.Utils.HitTest;
+using Xunit;
+
+/// <summary>The horizontal 100% stacked bar chart as a form holds it, bound to a data set and drawn.</summary>
+public class HorizontalStackedBar100Tests
+{
+    [Fact]
+    public void HorizontalStackedBar100_GivesEverySegmentTheHitRegionOfItsCategoryAndSeries()
+    {
+        ValdezoChart chart = new ValdezoChart { Chart = ChartTypes.HorizontalStackedBar100, Size = new Size(450, 350) };
+        chart.ChartControl.ToolTip.Active = true;
+        double[,] sales = { { 12, 19, 7, 15 }, { 8, 11, 14, 6 } };
+        chart.BindData(new AutoDataSet(new[] { "Q1", "Q2", "Q3", "Q4" }, new[] { "North", "South" }, sales).GetValdezoDataSet(), new ValdezoDataLayout());
+        chart.ChartControl.ExportImage(new MemoryStream(), ImageFormat.Png);
+
+        Assert.Equal(8, chart.ChartControl.ToolTip.Count);
+        for (int i = 0; i < 8; i++)
+        {
+            HitTestInfo hit = chart.ChartControl.ToolTip[i];
+            Assert.Equal(sales[hit.RowNumber, hit.ColumnNumber], hit.Value, 3);
+        }
+    }
+}
