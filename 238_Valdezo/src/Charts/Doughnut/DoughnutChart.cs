@@ -84,6 +84,9 @@ using Valdezo.Elements.Background;
 					normdata[i] = datapoint[i]/maxData;
 				}
 
+				// The slices' hit regions are looked up among the data points, which the paint
+				// has just cleared.
+				UpdateDoughnutDataPoint();
 				Draw2DDoughnut(g, Properties, normdata);
 			}
 		}
