@@ -9,10 +9,13 @@ namespace WeltaRia
 {
     public partial class QuestionGroupList : List<QuestionGroup>
     {
-        /// <summary>The group with this back-end name, or null.</summary>
+        /// <summary>
+        /// The group with this back-end name in any case, or null, as the question list finds a
+        /// question: the pieces name one group in several cases (261's "Internal use", elsewhere "Internal Use").
+        /// </summary>
         public QuestionGroup this[string BackendName]
         {
-            get { return Find(group => group.BackendName == BackendName); }
+            get { return Find(group => string.Equals(group.BackendName, BackendName, StringComparison.OrdinalIgnoreCase)); }
         }
 
         /// <summary>Copies of the groups, so that a calculation on them leaves these unchanged.</summary>
