@@ -9,16 +9,22 @@ namespace WeltaRia
         /// </summary>
         public virtual object RunWindowsetInitialSetup(string hook, params object[] parameters)
         {
+            return RunPKLibraryHook(205, "WindowsetInitialSetup", hook, parameters);
+        }
+
+        /// <summary>Runs a hook of a class of the brand's PK library; none when that library can't be had (see RunWindowsetInitialSetup).</summary>
+        public virtual object RunPKLibraryHook(int LibraryID, string ClassName, string hook, params object[] parameters)
+        {
             try
             {
-                if (DataAccess == null || DataAccess.GetPKLibrary(205, "WindowsetInitialSetup") == null)
+                if (DataAccess == null || DataAccess.GetPKLibrary(LibraryID, ClassName) == null)
                     return null;
             }
             catch (System.Exception)
             {
                 return null;
             }
-            return RunPKLibraryClassFunction(205, "WindowsetInitialSetup", hook, parameters);
+            return RunPKLibraryClassFunction(LibraryID, ClassName, hook, parameters);
         }
     }
 }

@@ -43,12 +43,14 @@ namespace WeltaRia
         /// <summary>
         /// Lays the set's windows out in its NumberWide by NumberHigh grid, in order, row by row
         /// from the set's start: the set's width less its vertical mulls is shared equally by
-        /// the columns, its height less its horizontal mulls by the rows.
+        /// the columns, its height less its horizontal mulls by the rows; between the brand's
+        /// dimension logic's (PK 215) hooks, as its pieces log them ("BeforeWindowSetFillWindows -> ...").
         /// </summary>
         public virtual void FillWindowsWrap()
         {
             if (Windows.Count == 0)
                 return;
+            LibraryObject?.RunPKLibraryHook(215, "WindowDimensionLogic", "BeforeWindowSetFillWindows", this);
             int wide = Math.Max(1, NumberWide);
             int high = Math.Max(1, (Windows.Count + wide - 1) / wide);
             float vertical = mulls.Where(m => m.Orientation == MullOrientations.Vertical).Sum(m => m.Width);
@@ -66,6 +68,7 @@ namespace WeltaRia
                 window.StartX = StartX + column * (columnWidth + verticalGap);
                 window.StartY = StartY + row * (rowHeight + horizontalGap);
             }
+            LibraryObject?.RunPKLibraryHook(215, "WindowDimensionLogic", "AfterWindowSetFillWindows", this);
         }
         /// <summary>The set's tip-to-tip measurements.</summary>
         public virtual DimensionList TipToTipDimensions { get; set; } = new DimensionList();

@@ -20,7 +20,7 @@ Public Class WindowDimensionLogicTests
     End Function
 
     ''' <summary>A hung unit, 29 by 58 1/2, its two sashes' glass one above the other.</summary>
-    Private Shared Function HungUnit() As Window
+    Friend Shared Function HungUnit() As Window
         Dim unit As New Window
         Dim asUnit As AWindow = unit
         ' The library's query cache holds the unit's product tree node, as the shared functions
