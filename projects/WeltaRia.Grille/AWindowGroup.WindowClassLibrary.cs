@@ -17,8 +17,9 @@ namespace WeltaRia
         /// Regroups the windows mulled together: one group per window set, over its windows and
         /// the mulls between them, or one per window when each wrap unit is looked at separately.
         /// A group is the data access's unit of the first window's wrap ID, with the brand's
-        /// common and wrapping classes over the same windows; a plain unit without a data access
-        /// or a wrap ID (a window read back from a line's text keeps none).
+        /// common and wrapping classes over the same windows, which become the windows' and the
+        /// set's parents (the PK library reads a unit's wrapping and common there); a plain unit
+        /// without a data access or a wrap ID (a window read back from a line's text keeps none).
         /// </summary>
         public virtual void CalcMullWindowGroups(bool LookAtWrapUnitSeparately)
         {
@@ -34,15 +35,25 @@ namespace WeltaRia
                     unit.CommonDLL.Windows.AddRange(windows);
                     unit.CommonDLL.WindowSets.Add(windowset);
                     unit.CommonDLL.Mulls.AddRange(mulls);
+                    windows.ForEach(window => window.ParentCommon = unit.CommonDLL);
+                    windowset.ParentCommon.Add(unit.CommonDLL);
                 }
                 if (unit.WrappingDLL != null)
                 {
                     unit.WrappingDLL.Windows.AddRange(windows);
                     unit.WrappingDLL.WindowSets.Add(windowset);
+                    windows.ForEach(window => window.ParentWrapping = unit.WrappingDLL);
+                    windowset.ParentWrapping.Add(unit.WrappingDLL);
                 }
                 return unit;
             }
 
+            // The sets leave the units made before (074, 258 and 263 detach the wrappings they attach for a while the same way).
+            foreach (AWindowset windowset in WindowSets)
+            {
+                windowset.ParentCommon.RemoveAll(common => mullWindowGroups.Exists(unit => unit.CommonDLL == common));
+                windowset.ParentWrapping.RemoveAll(wrapping => mullWindowGroups.Exists(unit => unit.WrappingDLL == wrapping));
+            }
             mullWindowGroups.Clear();
             foreach (AWindowset windowset in WindowSets)
             {

@@ -101,8 +101,11 @@ Public Class DimensionLineTests
     End Sub
 
     ''' <summary>The brand's data access as the configurator hands it to a library: inches, backend and user.</summary>
-    Private Class ImperialDataAccess
+    Friend Class ImperialDataAccess
         Implements WeltaRia.Data.IDataAccess
+
+        ''' <summary>The unit the data access hands a window group for a wrap ID.</summary>
+        Public MullWindowGroup As AMullWindowGroup
 
         Public ReadOnly Property BackendMeasurementType As TormeVex.ManufacturerMeasurementTypes = TormeVex.ManufacturerMeasurementTypes.Imperial Implements WeltaRia.Data.IDataAccess.BackendMeasurementType
         Public ReadOnly Property UserMeasurementType As TormeVex.ManufacturerMeasurementTypes = TormeVex.ManufacturerMeasurementTypes.Imperial Implements WeltaRia.Data.IDataAccess.UserMeasurementType
@@ -143,7 +146,7 @@ Public Class DimensionLineTests
         End Function
 
         Public Function GetMullWindowGroup(ByVal WrapID As Integer, ByVal WID As Integer, ByVal WSID As Integer) As Object Implements WeltaRia.Data.IDataAccess.GetMullWindowGroup
-            Return Nothing
+            Return MullWindowGroup
         End Function
 
         Public Function LookupPricingAttr(ByVal PriceCode As String, ByVal PriceGroup As String, ByVal Attr1 As String, ByVal Attr2 As String) As Single Implements WeltaRia.Data.IDataAccess.LookupPricingAttr
