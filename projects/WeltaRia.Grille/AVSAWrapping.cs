@@ -11,19 +11,28 @@ namespace WeltaRia
 {
     public abstract partial class AVSAWrapping : AVSAObject
     {
-        /// <summary>A copy of the wrapping for another data access.</summary>
+        /// <summary>
+        /// A copy of the wrapping for another data access, with question groups, window lists and
+        /// drawing of its own: the data access hands out a copy of the PK cache's wrapping, which is
+        /// never changed itself (140).
+        /// </summary>
         public virtual AVSAWrapping Clone(WeltaRia.Data.IDataAccess dataAccess)
         {
             AVSAWrapping copy = (AVSAWrapping)MemberwiseClone();
             copy.DataAccess = dataAccess;
+            copy.QuestionGroups = QuestionGroups?.Clone();
+            copy.Windows = new List<AWindow>(Windows);
+            copy.WindowSets = new ModelArrayList<AWindowset>();
+            copy.WindowSets.AddRange(WindowSets);
+            copy.oPC = new ZALDETIA.Controls.RenderControl.Primes.PrimeContainer();
             return copy;
         }
 
         public QuestionGroupList QuestionGroups { get; set; } = new QuestionGroupList();
 
-        public List<AWindow> Windows { get; } = new List<AWindow>();
+        public List<AWindow> Windows { get; private set; } = new List<AWindow>();
 
-        public ModelArrayList<AWindowset> WindowSets { get; } = new ModelArrayList<AWindowset>();
+        public ModelArrayList<AWindowset> WindowSets { get; private set; } = new ModelArrayList<AWindowset>();
 
         public int WrapID { get; set; }
 
