@@ -53,10 +53,14 @@ namespace ZALDETIA.ApplicationObject
         /// <summary>The client's data access through the quote web service.</summary>
         public ZALDETIA.RemoteDataAccess.RemoteDataAccess RemoteDataAccess { get; set; }
 
-        /// <summary>What a quote's totals are priced with, for this application's user and configuration.</summary>
+        /// <summary>
+        /// What a quote's totals are priced with, for this application's user and configuration: the
+        /// quote's tax code, from the server for a positive ID (as 155 builds it), and its client's list price codes.
+        /// </summary>
         public TormeVex.Quotation.QuotePricingParams GetQuotePricingParams(TormeVex.Quotation.clsQuotation Quote)
         {
-            return GetQuotePricingParams(Quote, User, AppConfig, null, false);
+            TormeVex.ClientTaxCode oTaxCode = Quote.ClientTaxCodeID > 0 && RemoteDataAccessSQL != null ? RemoteDataAccessSQL.GetClientTaxCode(Quote.ClientTaxCodeID) : null;
+            return GetQuotePricingParams(Quote, User, AppConfig, oTaxCode, UseCustomerListPriceCodes(Quote.ClientID));
         }
 
         /// <summary>
