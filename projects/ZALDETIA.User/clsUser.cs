@@ -26,7 +26,7 @@ namespace ZALDETIA.User
         /// <summary>
         /// Loads the user from its serialization: a &lt;User&gt; element whose children are the
         /// user's fields (&lt;UserID&gt;, &lt;UserName&gt;, &lt;Manufacturer&gt;True&lt;/Manufacturer&gt;, &lt;LocalMode&gt;, &lt;SecurityXML&gt; with the rights
-        /// XML as text); fields that are absent keep their values.
+        /// XML as text, &lt;ConfiguratorSecurityXML&gt; with the configurator's name/values, which a brand's data access reads); fields that are absent keep their values.
         /// </summary>
         public void LoadSerialization(string xml)
         {
@@ -48,6 +48,9 @@ namespace ZALDETIA.User
                         break;
                     case "SecurityXML":
                         SecurityXML = field.InnerText;
+                        break;
+                    case "ConfiguratorSecurityXML":
+                        ConfiguratorSecurityXML = field.InnerText;
                         break;
                     case "LocalMode":
                         LocalMode = Convert.ToBoolean(field.InnerText);
