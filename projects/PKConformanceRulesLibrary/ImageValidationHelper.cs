@@ -67,15 +67,15 @@ namespace PKConformanceRulesLibrary
         }
 
         /// <summary>
-        /// Help images of the answer tables. With IgnoreUnansweredAnswers the answers named @Answer
-        /// and the dimension answers named @Dimension are left out.
+        /// Help images of the answer tables. With IgnoreUnansweredAnswers the answers whose backend
+        /// name is @Answer and the dimension answers whose backend name is @Dimension are left out.
         /// </summary>
         public string GetAnswersSqlCommand(bool includeEmpty, bool skipGrillePattern)
         {
             List<string> selects = new List<string>
             {
-                Select(Strings.Answers, "Answers", "HelpImage", includeEmpty, IgnoreUnansweredAnswers ? "Name <> @Answer" : null),
-                Select(Strings.DimensionAnswers, "DimensionAnswers", "HelpImage", includeEmpty, IgnoreUnansweredAnswers ? "Name <> @Dimension" : null),
+                Select(Strings.Answers, "Answers", "HelpImage", includeEmpty, IgnoreUnansweredAnswers ? "BackendName <> @Answer" : null),
+                Select(Strings.DimensionAnswers, "DimensionAnswers", "HelpImage", includeEmpty, IgnoreUnansweredAnswers ? "BackendName <> @Dimension" : null),
                 Select(Strings.GrilleAppAnswers, "GrilleAppAnswer", "HelpImage", includeEmpty),
                 Select(Strings.GrilleApps, "GrilleApp", "HelpImage", includeEmpty)
             };
@@ -112,7 +112,7 @@ namespace PKConformanceRulesLibrary
                 "Dimension Answers", "Dimensions", "Question Groups", "Answer Display Property Overrides",
                 "Product List Tiles", "Product List Answers", "Product List Questions"
             };
-            return Union(labels.Select(label => Select(label, label == "Product Tree" ? "Tree" : label.Replace(" ", ""), "InfoLink", includeEmpty)));
+            return Union(labels.Select(label => Select(label, label == "Product Tree" ? "Tree" : label.Replace(" ", ""), "InfoLinkURL", includeEmpty)));
         }
 
         /// <summary>
