@@ -367,7 +367,7 @@ namespace WeltaRia
         /// </summary>
         public void LoadLocalizedConfiguration(string culture)
         {
-            DirectoryInfo localizationDirectory = new DirectoryInfo("Localizations\\" + culture);
+            DirectoryInfo localizationDirectory = new DirectoryInfo(Path.Combine("Localizations", culture));
 
             if (localizationDirectory.Exists)
             {
