@@ -102,8 +102,8 @@ namespace ZALDETIA.RemoteDataAccess
         /// <summary>
         /// Gets the quote from the server, less the drawings, unit configurations and attachments the
         /// comparisons say the client holds; HeldQuoteSerialization is the quote the client has, null
-        /// for none. The quote comes as its serialization and its header XML; the server's log is
-        /// handed back in Log.
+        /// for none. The quote comes as its serialization and its header XML (none: the header its
+        /// serialization carries stays); the server's log is handed back in Log.
         /// </summary>
         public ReturnCodes GetQuoteFromServerUpdatesOnly(Guid QuoteID, ref clsQuotation Quote, ref string Log, bool LoadLineItems, string HeldQuoteSerialization,
             string DrawingComparison, string UnitConfigurationComparison, AttachmentHashCodeList AttachmentHashCodes)
@@ -120,7 +120,10 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 Quote = new clsQuotation();
                 Quote.LoadSerialization(sQuote);
-                Quote.QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = sHeader };
+                if (sHeader != null)
+                {
+                    Quote.QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = sHeader };
+                }
             }
             return eResult;
         }
