@@ -81,6 +81,11 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
             _shown.Clear();
             _shownType = rule.RuleType;
             _shown.AddRange(CreateControls(rule));
+            // Each fills its lists (custom functions, detail drawings, models, source types) before
+            // a rule loads into it; the Q&A setting control does so in its own load, once it has the rule.
+            foreach (BaseControl control in _shown)
+                if (!(control is QnASettingActionControl))
+                    control.ReloadCustomFunctions();
             // Below them, the rule's conditions (278's condition control).
             var conditions = new StandardConditionControl { PriceBookID = rule.PriceBookID };
             conditions.Initialize(_appObject);
@@ -154,6 +159,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                 var action = new DetailDrawingActionControl();
                 target.Initialize(_appObject.DataAccess);
                 action.Initialize(_appObject);
+                target.SelectedDetailDrawingChanged += (s, e) => action.SelectedDetailDrawingUpdated(target.SelectedDetailDrawing);
                 return new BaseControl[] { target, action };
             }
             if (type == SimpleRuleTypes.EntryDoorGlassImageLocation || type == SimpleRuleTypes.SwitchEntryDoorGroup)
