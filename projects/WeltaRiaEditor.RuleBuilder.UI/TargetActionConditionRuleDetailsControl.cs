@@ -86,8 +86,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
             foreach (BaseControl control in _shown)
                 if (!(control is QnASettingActionControl))
                     control.ReloadCustomFunctions();
-            // Below them, the rule's conditions (278's condition control).
-            var conditions = new StandardConditionControl { PriceBookID = rule.PriceBookID };
+            // Below them, the rule's conditions (278's condition control), with the custom condition
+            // functions of its rule type.
+            var conditions = new StandardConditionControl { PriceBookID = rule.PriceBookID, CustomFunctionType = CustomFunction.GetCustomFunctionConditionType(rule.RuleType) };
             conditions.Initialize(_appObject);
             _shown.Add(conditions);
             foreach (BaseControl control in _shown)

@@ -22,8 +22,6 @@ namespace WeltaRiaEditor
         LimitationAction,
         LimitationCondition,
         LimitationRuleUICombo,
-        NoCustomFunction,
-        None,
         NotSet,
         OrderMessage,
         PostAddToCart,
@@ -57,7 +55,12 @@ namespace WeltaRiaEditor
         StepsCondition,
         SwitchParametricCondition,
         SwitchParametricValue,
-        Unknown,
-        ValueFunction
+        ValueFunction,
+        // A rule type's slot with no custom function: the rule type mapping (273's
+        // GetCustomFunctionTypesForRuleType) gives NotSet, the condition control reads None and
+        // NoCustomFunction, the data access Unknown.
+        None = NotSet,
+        NoCustomFunction = NotSet,
+        Unknown = NotSet
     }
 }

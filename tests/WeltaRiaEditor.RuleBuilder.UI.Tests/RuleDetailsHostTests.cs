@@ -57,5 +57,25 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 Assert.Contains(Strings.EDMLmodelNeeded, errors.ErrorMessages);
             }
         }
+
+        [Fact]
+        public void TheConditionsOfferTheCustomConditionFunctionsOfTheRuleTypeOnly()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetCustomFunctions"] = new[] { new KeyValuePair<string, int>("Max width", 7) };
+            var limitation = new RuleDefinition { RuleType = SimpleRuleTypes.WindowApplicationLimitation, ActionInformation = new LimitationRuleAction() };
+            var transform = new RuleDefinition { RuleType = SimpleRuleTypes.WindowTransform, ActionInformation = new ActionInformation() };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(limitation, ref loadErrors);
+                Assert.Single(((TreeView)form.Controls.Find("tvAvailableFields", true).Single()).Nodes.Find("CustomFunctions", false));
+                Assert.Contains(data.Calls, c => c.MethodName == "GetCustomFunctions" && Equals(c.Args[0], CustomFunctionTypes.LimitationCondition));
+
+                host.LoadRuleDetails(transform, ref loadErrors);
+                Assert.Empty(((TreeView)form.Controls.Find("tvAvailableFields", true).Single()).Nodes.Find("CustomFunctions", false));
+            }
+        }
     }
 }
