@@ -1,6 +1,8 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
+using TormeVex.NameValue;
+using WeltaRiaEditor.Data;
 using WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ActionControls;
 using WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ConditionControls;
 using WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.TargetControls;
@@ -179,22 +181,74 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
             bool grille = DisplayPropertyOverrideRuleHelper.IsDisplayPropertyOverrideGrilleRule(type) || type == SimpleRuleTypes.GrilleAppAndPatternFilter
                 || type == SimpleRuleTypes.GrilleAppDefault || type == SimpleRuleTypes.GrillePatternDefault;
             BaseControl targetControl = grille ? (BaseControl)new GrilleTargetControl() : new QnATargetControl();
+            var question = targetControl as QnATargetControl;
             if (RuleDefinition.IsQASettingRule(type) || DisplayPropertyOverrideRuleHelper.IsDisplayPropertyOverrideRule(type) || DisplayPropertyOverrideRuleHelper.IsDisplayPropertyOverrideGrilleRule(type))
             {
                 var setting = new QnASettingActionControl();
                 setting.Initialize(_appObject.DataAccess);
+                if (question != null)
+                    FillQuestions(question, type, setting);
                 return new BaseControl[] { targetControl, setting };
             }
             var visibility = new ShowEnableHideDisableActionControl();
             visibility.Initialize(_appObject.DataAccess);
-            var question = targetControl as QnATargetControl;
             if (question != null)
             {
-                EventHandler tell = (s, e) => visibility.UpdateFilteringOptionsForTarget(question.SelectedQuestion != null, !string.IsNullOrEmpty(question.SelectedAnswer.Key));
+                FillQuestions(question, type, null);
+                EventHandler tell = (s, e) => visibility.UpdateFilteringOptionsForTarget(question.SelectedQuestion.ID != Guid.Empty, !string.IsNullOrEmpty(question.SelectedAnswer.Key));
                 question.SelectedQuestionChanged += tell;
                 question.SelectedAnswerChanged += tell;
             }
             return new BaseControl[] { targetControl, visibility };
+        }
+
+        /// <summary>
+        /// The Q&amp;A target's lists, which it leaves to its host, from the data access at the rule
+        /// type's level (the wrapping or grille app rules' questions, else the window's): the
+        /// question groups, a group's questions once it is chosen (a grille app's questions have no
+        /// group), and a question's answers once it is chosen, also for a setting action.
+        /// </summary>
+        private void FillQuestions(QnATargetControl target, SimpleRuleTypes type, QnASettingActionControl setting)
+        {
+            IEditorDataAccess data = _appObject.DataAccess;
+            bool wrapping = type == SimpleRuleTypes.WrappingQAFilter || type == SimpleRuleTypes.WrappingQADefault
+                || type == SimpleRuleTypes.WrappingQASetting || type == SimpleRuleTypes.WrappingAnswersDisplayPropertyOverride;
+            bool grilleApp = type == SimpleRuleTypes.GrilleAppQAFilter || type == SimpleRuleTypes.GrilleAppQADefault
+                || type == SimpleRuleTypes.GrilleAppQASetting || type == SimpleRuleTypes.GrilleApplicationAnswersDisplayPropertyOverride;
+            target.AutoRefreshAvailableQuestionGroups = target.AutoRefreshAvailableQuestions = target.AutoRefreshAvailableAnswers = true;
+            target.SelectedQuestionGroupChanged += (s, e) =>
+            {
+                Guid group = target.SelectedQuestionGroup.ID;
+                target.AvailableQuestions.Clear();
+                if (group != Guid.Empty)
+                    foreach (NameGUID q in wrapping ? data.GetWrappingQuestionNames(group, false, true) : data.GetWindowQuestionNames(group, false, true))
+                        target.AvailableQuestions.Add(q);
+            };
+            target.SelectedQuestionChanged += (s, e) =>
+            {
+                Guid q = target.SelectedQuestion.ID;
+                target.AvailableAnswers.Clear();
+                if (setting != null)
+                    setting.AvailableAnswers.Clear();
+                if (q == Guid.Empty)
+                    return;
+                foreach (KeyValuePair<string, string> answer in grilleApp ? data.GetGrilleAppAnswerNamesForQuestion(q)
+                    : wrapping ? data.GetWrappingAnswerNamesForQuestion(q) : data.GetWindowAnswerNamesForQuestion(q))
+                {
+                    target.AvailableAnswers.Add(answer);
+                    if (setting != null)
+                        setting.AvailableAnswers.Add(answer);
+                }
+            };
+            if (grilleApp)
+            {
+                target.ShowQuestionGroups = false;
+                foreach (NameGUID q in data.GetGrilleAppQuestionNames(false, true))
+                    target.AvailableQuestions.Add(q);
+            }
+            else
+                foreach (NameGUID g in wrapping ? data.GetWrappingQuestionGroupNames() : data.GetWindowQuestionGroupNames())
+                    target.AvailableQuestionGroups.Add(g);
         }
     }
 }

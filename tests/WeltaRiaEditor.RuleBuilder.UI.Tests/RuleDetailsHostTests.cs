@@ -77,5 +77,32 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 Assert.Empty(((TreeView)form.Controls.Find("tvAvailableFields", true).Single()).Nodes.Find("CustomFunctions", false));
             }
         }
+        [Fact]
+        public void AWindowFilterRuleOpensOnItsQuestionAndAnswerAndSavesTheAnswerChosen()
+        {
+            var group = new TormeVex.NameValue.NameGUID { Name = "Grid", ID = System.Guid.NewGuid() };
+            var question = new TormeVex.NameValue.NameGUID { Name = "Pattern", ID = System.Guid.NewGuid() };
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetWindowQuestionGroupNames"] = new TormeVex.NameValue.NameGUIDList { group };
+            data.Answers["GetWindowQuestionNames"] = new TormeVex.NameValue.NameGUIDList { question };
+            data.Answers["GetWindowAnswerNamesForQuestion"] = new[] { new KeyValuePair<string, string>("Colonial", "COL"), new KeyValuePair<string, string>("Prairie", "PRA") };
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.WindowQAFilter, ActionInformation = new ActionInformation { Action = SRActions.Hide } };
+            rule.ActionInformation.TargetQuestion = new SimpleRuleQuestion { GroupID = group.ID, QuestionID = question.ID, AnswerName = "COL" };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(rule, ref loadErrors);
+                var answers = (ComboBox)form.Controls.Find("cbxAnswers", true).Single();
+                Assert.Equal(question.ID, ((ComboBox)form.Controls.Find("cbxQuestions", true).Single()).SelectedValue);
+                Assert.Equal("COL", answers.SelectedValue);
+
+                answers.SelectedValue = "PRA";
+                var saveErrors = new RuleDetailSaveErrorManager();
+                host.SaveDetailsToRule(rule, ref saveErrors);
+                Assert.Equal("PRA", rule.ActionInformation.TargetQuestion.AnswerName);
+                Assert.Equal(question.ID, rule.ActionInformation.TargetQuestion.QuestionID);
+            }
+        }
     }
 }
