@@ -486,6 +486,7 @@ namespace WeltaRiaEditor
 			this.lstUnAssignedAnswers.FormattingEnabled = true;
 			this.lstUnAssignedAnswers.Name = "lstUnAssignedAnswers";
 			this.lstUnAssignedAnswers.SelectionMode = System.Windows.Forms.SelectionMode.MultiExtended;
+			this.lstUnAssignedAnswers.SelectedIndexChanged += new System.EventHandler(this.lstUnAssignedAnswers_SelectedIndexChanged);
 			// 
 			// btnAssignSome
 			// 
