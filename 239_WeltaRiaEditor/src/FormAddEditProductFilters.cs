@@ -224,7 +224,7 @@ namespace WeltaRiaEditor
             else if (record.Name.Length > 50)
             {
                 MessageBox.Show(this,
-                    string.Format(TemplatesLogicCore.Strings.TheNameIsTooLong, 50),
+                    string.Format(TemplatesLogicCore.Strings.TheNameIsTooLong, "product filter", 50, record.Name.Length),
                     this.Text,
                     MessageBoxButtons.OK);
                 return false;
