@@ -104,5 +104,20 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 Assert.Equal(question.ID, rule.ActionInformation.TargetQuestion.QuestionID);
             }
         }
+        [Fact]
+        public void APricingValueOffersItsRoundingsAndStandardVariablesByName()
+        {
+            using (var form = new Form())
+            {
+                var action = new TargetActionConditionRuleControls.ActionControls.PricingValueActionControl();
+                form.Controls.Add(action);
+                form.Show();
+                var rounding = (ComboBox)form.Controls.Find("cbxRoundingDirection", true).Single();
+                var variables = (ComboBox)form.Controls.Find("cbxPricingVariable", true).Single();
+
+                Assert.Equal(new[] { "Nearest", "Up", "Down" }, rounding.Items.Cast<object>().Select(rounding.GetItemText));
+                Assert.Contains("Call width", variables.Items.Cast<object>().Select(variables.GetItemText));
+            }
+        }
     }
 }
