@@ -635,8 +635,6 @@ namespace WeltaRiaEditor
         BomTemplate,
         Color,
         Custom,
-        CustomFunction,
-        CustomFunctionConditions,
         DesignGrille,
         DimensionType,
         DistributedGrille,
@@ -660,6 +658,10 @@ namespace WeltaRiaEditor
         WindowSet,
         WindowSetTemplateType,
         WindowTemplateType,
+        // The condition control names its custom function column three ways: the field tree's node
+        // and the row it makes (CustomFunction), the assign (Custom) and the save (CustomFunctionConditions).
+        CustomFunction = Custom,
+        CustomFunctionConditions = Custom,
         ParametricParameter = ParametricParameterValue,
         Question = SimpleRuleQuestion,
         DrawingParam = DrawingParameter,

@@ -119,5 +119,25 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 Assert.Contains("Call width", variables.Items.Cast<object>().Select(variables.GetItemText));
             }
         }
+        [Fact]
+        public void ACustomFunctionAssignedAsAConditionIsSavedToTheRule()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetCustomFunctions"] = new[] { new KeyValuePair<string, int>("Max width", 7) };
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.WindowApplicationLimitation, ActionInformation = new LimitationRuleAction() };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(rule, ref loadErrors);
+                var tree = (TreeView)form.Controls.Find("tvAvailableFields", true).Single();
+                tree.SelectedNode = tree.Nodes["CustomFunctions"].Nodes[0];
+                ((Button)form.Controls.Find("btnAssign", true).Single()).PerformClick();
+
+                var saveErrors = new RuleDetailSaveErrorManager();
+                host.SaveDetailsToRule(rule, ref saveErrors);
+                Assert.Equal(7, rule.ConditionInformation.CustomConditionFunctionID);
+            }
+        }
     }
 }
