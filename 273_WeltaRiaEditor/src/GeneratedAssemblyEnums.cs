@@ -636,7 +636,6 @@ namespace WeltaRiaEditor
         Color,
         Custom,
         DesignGrille,
-        DimensionType,
         DistributedGrille,
         Material,
         Metadata,
@@ -650,14 +649,20 @@ namespace WeltaRiaEditor
         SortedStringList,
         TargetPartsList,
         TemplateProductType,
-        UnitTemplate,
-        Window,
-        WindowDATarget,
-        WindowFieldQuestion,
-        WindowQATarget,
-        WindowSet,
-        WindowSetTemplateType,
-        WindowTemplateType,
+        // The condition control's field tree names its nodes' columns otherwise than its assign
+        // reads them: a unit's template, a window set's template (the assign's flag for the window
+        // set), a question or a dimension (the assign reads its question from the node).
+        UnitTemplate = Template,
+        WindowSet = TemplateProductType,
+        WindowQATarget = SimpleRuleQuestion,
+        WindowDATarget = SimpleRuleQuestion,
+        // Its rows are written under other names than its save reads them: a question (the free
+        // text and the multiple choice rows), a dimension, a unit's or a window set's template.
+        Window = SimpleRuleSourceQuestion,
+        WindowFieldQuestion = SimpleRuleSourceQuestion,
+        DimensionType = Dimension,
+        WindowTemplateType = SeriesTemplate,
+        WindowSetTemplateType = SeriesTemplateForWindowSet,
         // The condition control names its custom function column three ways: the field tree's node
         // and the row it makes (CustomFunction), the assign (Custom) and the save (CustomFunctionConditions).
         CustomFunction = Custom,
@@ -921,8 +926,6 @@ namespace WeltaRiaEditor
         DataItemQuestion,
         InvalidSimpleRuleQuestion,
         SystemValueQuestion,
-        Window,
-        Wrapping,
         Layout,
         GrilleAppValue,
         GrillePatternValue,
@@ -1031,6 +1034,10 @@ namespace WeltaRiaEditor
         WrapQuestion = WrappingQuestion,
         GALineItemQuestion = GrilleAppQuestion,
         DimensionAttribute = WindowDimension,
+        // The other version's names of the window and wrapping questions (the condition control's
+        // free text rows, the script generator, the lookup tables' import and export, the data access).
+        Window = WindowQuestion,
+        Wrapping = WrappingQuestion,
         WindowQA = WindowQuestion,
         WrappingQA = WrappingQuestion,
         GrilleAppQA = GrilleAppQuestion,

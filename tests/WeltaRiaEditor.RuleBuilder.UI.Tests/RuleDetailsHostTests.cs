@@ -139,5 +139,36 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 Assert.Equal(7, rule.ConditionInformation.CustomConditionFunctionID);
             }
         }
+        [Fact]
+        public void AQuestionOrATemplateAssignedFromTheFieldTreeIsSavedAsTheRulesCondition()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            var group = System.Guid.NewGuid();
+            var color = new Question { QuestionID = System.Guid.NewGuid(), BackendName = "Color", DisplayName = "Color", QuestionType = QuestionTypes.FreeFormText };
+            data.Answers["GetWindowQuestionGroups"] = new List<QuestionGroup> { new QuestionGroup { GroupID = group, GroupName = "Grid" } };
+            data.Answers["GetWindowQuestionsByGroupId"] = new Dictionary<System.Guid, List<Question>> { [group] = new List<Question> { color } };
+            foreach (string field in new[] { "WindowQA", "Series" })
+            {
+                var rule = new RuleDefinition { RuleType = SimpleRuleTypes.WindowApplicationLimitation, ActionInformation = new LimitationRuleAction() };
+                using (var form = new Form())
+                {
+                    var host = Host(data, form);
+                    var loadErrors = new RuleDetailLoadErrorManager();
+                    host.LoadRuleDetails(rule, ref loadErrors);
+                    var tree = (TreeView)form.Controls.Find("tvAvailableFields", true).Single();
+                    tree.SelectedNode = field == "Series" ? tree.Nodes["Window"].Nodes["Series"] : tree.Nodes["Window"].Nodes["WindowQA"].Nodes[group.ToString()].Nodes["Color"];
+                    ((Button)form.Controls.Find("btnAssign", true).Single()).PerformClick();
+                    var grid = (TenTec.Windows.iGridLib.iGrid)form.Controls.Find("iGridConditions", true).Single();
+                    grid.Rows.Cast<TenTec.Windows.iGridLib.iGRow>().Single(r => r.Type == TenTec.Windows.iGridLib.iGRowType.Data).Cells["Value"].Value = field == "Series" ? (object)5 : "White";
+
+                    var saveErrors = new RuleDetailSaveErrorManager();
+                    host.SaveDetailsToRule(rule, ref saveErrors);
+                    if (field == "Series")
+                        Assert.Equal(5, rule.ConditionInformation.SeriesID);
+                    else
+                        Assert.Equal(new object[] { color.QuestionID, "Color" }, new object[] { rule.ConditionInformation.Source.QuestionID, rule.ConditionInformation.Source.QuestionName });
+                }
+            }
+        }
     }
 }
