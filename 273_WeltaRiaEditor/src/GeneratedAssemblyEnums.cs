@@ -926,7 +926,6 @@ namespace WeltaRiaEditor
         DataItemQuestion,
         InvalidSimpleRuleQuestion,
         SystemValueQuestion,
-        Layout,
         GrilleAppValue,
         GrillePatternValue,
         NotSelected,
@@ -1034,10 +1033,12 @@ namespace WeltaRiaEditor
         WrapQuestion = WrappingQuestion,
         GALineItemQuestion = GrilleAppQuestion,
         DimensionAttribute = WindowDimension,
-        // The other version's names of the window and wrapping questions (the condition control's
-        // free text rows, the script generator, the lookup tables' import and export, the data access).
+        // The other version's names of the window, wrapping and layout questions (the condition
+        // control's free text rows, the script generator, the descriptions, the lookup tables' import
+        // and export, the data access).
         Window = WindowQuestion,
         Wrapping = WrappingQuestion,
+        Layout = LayoutQuestion,
         WindowQA = WindowQuestion,
         WrappingQA = WrappingQuestion,
         GrilleAppQA = GrilleAppQuestion,

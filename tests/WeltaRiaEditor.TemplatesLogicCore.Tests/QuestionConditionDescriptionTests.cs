@@ -1,0 +1,21 @@
+using Xunit;
+
+namespace WeltaRiaEditor.TemplatesLogicCore.Tests
+{
+    public class QuestionConditionDescriptionTests
+    {
+        [Fact]
+        public void ALayoutQuestionConditionIsDescribedByItsQuestion()
+        {
+            // A layout question condition as the condition control saves it (its rows' LayoutQuestion).
+            RuleDefinition rule = RuleDefinition.ReturnNewBlankRule(SimpleRuleTypes.Pricing);
+            rule.ConditionInformation = new SimpleRule { ConditionTarget = ConditionTargetType.Unit, Source = new SimpleRuleQuestion { Type = SimpleRuleQuestionTypes.LayoutQuestion, QuestionName = "Stacking", AnswerValue = "Twin", QuestionConditionType = QuestionConditionTypes.MultiChoiceAnswer } };
+            ((PricingRuleAction)rule.ActionInformation).Adder = 25;
+
+            int splitPoint;
+            string description = CoreRoutines.GenerateRuleDescription(rule, new GenerateDescriptionsContextInformation(null), out splitPoint);
+
+            Assert.Contains("where the Stacking Layout Question", description);
+        }
+    }
+}
