@@ -929,8 +929,6 @@ namespace WeltaRiaEditor
         GrilleAppValue,
         GrillePatternValue,
         NotSelected,
-        GrilleQuestion,
-        GrilleQuestionDefaultGrillePattern,
         Mull,
         MullQuestion,
         None,
@@ -1033,12 +1031,14 @@ namespace WeltaRiaEditor
         WrapQuestion = WrappingQuestion,
         GALineItemQuestion = GrilleAppQuestion,
         DimensionAttribute = WindowDimension,
-        // The other version's names of the window, wrapping and layout questions (the condition
-        // control's free text rows, the script generator, the descriptions, the lookup tables' import
-        // and export, the data access).
+        // The other version's names of the window, wrapping, layout, grille app and grille pattern
+        // questions (the condition control's free text rows, the script generator, the descriptions,
+        // the lookup tables' import and export, the data access).
         Window = WindowQuestion,
         Wrapping = WrappingQuestion,
         Layout = LayoutQuestion,
+        GrilleQuestion = GrilleAppQuestion,
+        GrilleQuestionDefaultGrillePattern = GrillePatternQuestion,
         WindowQA = WindowQuestion,
         WrappingQA = WrappingQuestion,
         GrilleAppQA = GrilleAppQuestion,
