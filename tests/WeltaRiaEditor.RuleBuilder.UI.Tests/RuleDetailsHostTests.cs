@@ -1,0 +1,174 @@
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+using WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls;
+using Xunit;
+
+namespace WeltaRiaEditor.RuleBuilder.UI.Tests
+{
+    public class RuleDetailsHostTests
+    {
+        private static TargetActionConditionRuleDetailsControl Host(WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess data, Form form)
+        {
+            var host = new TargetActionConditionRuleDetailsControl();
+            host.Initialize(WeltaRiaEditor.Tests.EditorMemory.Editor(data));
+            form.Controls.Add(host);
+            form.Show();
+            return host;
+        }
+
+        [Fact]
+        public void ALimitationRuleOpensWithItsCustomFunctionChosenAndSavesIt()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetCustomFunctions"] = new[] { new KeyValuePair<string, int>("Max width", 7) };
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.WindowApplicationLimitation, ActionInformation = new LimitationRuleAction { CustomActionFunctionID = 7, DisplayMessage = "Too wide" } };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+
+                Assert.True(host.LoadRuleDetails(rule, ref loadErrors), string.Join(", ", loadErrors.ErrorMessages));
+                Assert.Equal(7, ((ComboBox)form.Controls.Find("cboCustomFunction", true).Single()).SelectedValue);
+                ((LimitationRuleAction)rule.ActionInformation).CustomActionFunctionID = 0;
+                var saveErrors = new RuleDetailSaveErrorManager();
+                host.SaveDetailsToRule(rule, ref saveErrors);
+                Assert.Equal(7, ((LimitationRuleAction)rule.ActionInformation).CustomActionFunctionID);
+            }
+        }
+
+        [Fact]
+        public void ADetailDrawingRuleTellsItsActionTheDrawingChosen()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetAllDetailDrawings"] = new List<DetailDrawing> { new DetailDrawing { ID = 4, Name = "Sill", Type = DetailDrawingType.Drawing } };
+            data.Answers["GetEDMLModels"] = new[] { new KeyValuePair<int, string>(1, "SillModel") };
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.DetailDrawing, ActionInformation = new DetailDrawingDrawingRuleAction { DetailDrawing = new DetailDrawing { ID = 4 }, EDMLModelName = "SillModel" } };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(rule, ref loadErrors);
+                ((ComboBox)form.Controls.Find("cbxEDMLModelNames", true).Single()).SelectedIndex = -1;
+
+                // With no model chosen for a drawing, the check names the missing model.
+                var errors = new RuleDetailValidationErrorManager();
+                Assert.False(host.AreRuleDetailsValid(rule, ref errors));
+                Assert.Contains(Strings.EDMLmodelNeeded, errors.ErrorMessages);
+            }
+        }
+
+        [Fact]
+        public void TheConditionsOfferTheCustomConditionFunctionsOfTheRuleTypeOnly()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetCustomFunctions"] = new[] { new KeyValuePair<string, int>("Max width", 7) };
+            var limitation = new RuleDefinition { RuleType = SimpleRuleTypes.WindowApplicationLimitation, ActionInformation = new LimitationRuleAction() };
+            var transform = new RuleDefinition { RuleType = SimpleRuleTypes.WindowTransform, ActionInformation = new ActionInformation() };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(limitation, ref loadErrors);
+                Assert.Single(((TreeView)form.Controls.Find("tvAvailableFields", true).Single()).Nodes.Find("CustomFunctions", false));
+                Assert.Contains(data.Calls, c => c.MethodName == "GetCustomFunctions" && Equals(c.Args[0], CustomFunctionTypes.LimitationCondition));
+
+                host.LoadRuleDetails(transform, ref loadErrors);
+                Assert.Empty(((TreeView)form.Controls.Find("tvAvailableFields", true).Single()).Nodes.Find("CustomFunctions", false));
+            }
+        }
+        [Fact]
+        public void AWindowFilterRuleOpensOnItsQuestionAndAnswerAndSavesTheAnswerChosen()
+        {
+            var group = new TormeVex.NameValue.NameGUID { Name = "Grid", ID = System.Guid.NewGuid() };
+            var question = new TormeVex.NameValue.NameGUID { Name = "Pattern", ID = System.Guid.NewGuid() };
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetWindowQuestionGroupNames"] = new TormeVex.NameValue.NameGUIDList { group };
+            data.Answers["GetWindowQuestionNames"] = new TormeVex.NameValue.NameGUIDList { question };
+            data.Answers["GetWindowAnswerNamesForQuestion"] = new[] { new KeyValuePair<string, string>("Colonial", "COL"), new KeyValuePair<string, string>("Prairie", "PRA") };
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.WindowQAFilter, ActionInformation = new ActionInformation { Action = SRActions.Hide } };
+            rule.ActionInformation.TargetQuestion = new SimpleRuleQuestion { GroupID = group.ID, QuestionID = question.ID, AnswerName = "COL" };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(rule, ref loadErrors);
+                var answers = (ComboBox)form.Controls.Find("cbxAnswers", true).Single();
+                Assert.Equal(question.ID, ((ComboBox)form.Controls.Find("cbxQuestions", true).Single()).SelectedValue);
+                Assert.Equal("COL", answers.SelectedValue);
+
+                answers.SelectedValue = "PRA";
+                var saveErrors = new RuleDetailSaveErrorManager();
+                host.SaveDetailsToRule(rule, ref saveErrors);
+                Assert.Equal("PRA", rule.ActionInformation.TargetQuestion.AnswerName);
+                Assert.Equal(question.ID, rule.ActionInformation.TargetQuestion.QuestionID);
+            }
+        }
+        [Fact]
+        public void APricingValueOffersItsRoundingsAndStandardVariablesByName()
+        {
+            using (var form = new Form())
+            {
+                var action = new TargetActionConditionRuleControls.ActionControls.PricingValueActionControl();
+                form.Controls.Add(action);
+                form.Show();
+                var rounding = (ComboBox)form.Controls.Find("cbxRoundingDirection", true).Single();
+                var variables = (ComboBox)form.Controls.Find("cbxPricingVariable", true).Single();
+
+                Assert.Equal(new[] { "Nearest", "Up", "Down" }, rounding.Items.Cast<object>().Select(rounding.GetItemText));
+                Assert.Contains("Call width", variables.Items.Cast<object>().Select(variables.GetItemText));
+            }
+        }
+        [Fact]
+        public void ACustomFunctionAssignedAsAConditionIsSavedToTheRule()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetCustomFunctions"] = new[] { new KeyValuePair<string, int>("Max width", 7) };
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.WindowApplicationLimitation, ActionInformation = new LimitationRuleAction() };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(rule, ref loadErrors);
+                var tree = (TreeView)form.Controls.Find("tvAvailableFields", true).Single();
+                tree.SelectedNode = tree.Nodes["CustomFunctions"].Nodes[0];
+                ((Button)form.Controls.Find("btnAssign", true).Single()).PerformClick();
+
+                var saveErrors = new RuleDetailSaveErrorManager();
+                host.SaveDetailsToRule(rule, ref saveErrors);
+                Assert.Equal(7, rule.ConditionInformation.CustomConditionFunctionID);
+            }
+        }
+        [Fact]
+        public void AQuestionOrATemplateAssignedFromTheFieldTreeIsSavedAsTheRulesCondition()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            var group = System.Guid.NewGuid();
+            var color = new Question { QuestionID = System.Guid.NewGuid(), BackendName = "Color", DisplayName = "Color", QuestionType = QuestionTypes.FreeFormText };
+            data.Answers["GetWindowQuestionGroups"] = new List<QuestionGroup> { new QuestionGroup { GroupID = group, GroupName = "Grid" } };
+            data.Answers["GetWindowQuestionsByGroupId"] = new Dictionary<System.Guid, List<Question>> { [group] = new List<Question> { color } };
+            foreach (string field in new[] { "WindowQA", "Series" })
+            {
+                var rule = new RuleDefinition { RuleType = SimpleRuleTypes.WindowApplicationLimitation, ActionInformation = new LimitationRuleAction() };
+                using (var form = new Form())
+                {
+                    var host = Host(data, form);
+                    var loadErrors = new RuleDetailLoadErrorManager();
+                    host.LoadRuleDetails(rule, ref loadErrors);
+                    var tree = (TreeView)form.Controls.Find("tvAvailableFields", true).Single();
+                    tree.SelectedNode = field == "Series" ? tree.Nodes["Window"].Nodes["Series"] : tree.Nodes["Window"].Nodes["WindowQA"].Nodes[group.ToString()].Nodes["Color"];
+                    ((Button)form.Controls.Find("btnAssign", true).Single()).PerformClick();
+                    var grid = (TenTec.Windows.iGridLib.iGrid)form.Controls.Find("iGridConditions", true).Single();
+                    grid.Rows.Cast<TenTec.Windows.iGridLib.iGRow>().Single(r => r.Type == TenTec.Windows.iGridLib.iGRowType.Data).Cells["Value"].Value = field == "Series" ? (object)5 : "White";
+
+                    var saveErrors = new RuleDetailSaveErrorManager();
+                    host.SaveDetailsToRule(rule, ref saveErrors);
+                    if (field == "Series")
+                        Assert.Equal(5, rule.ConditionInformation.SeriesID);
+                    else
+                        Assert.Equal(new object[] { color.QuestionID, "Color" }, new object[] { rule.ConditionInformation.Source.QuestionID, rule.ConditionInformation.Source.QuestionName });
+                }
+            }
+        }
+    }
+}
