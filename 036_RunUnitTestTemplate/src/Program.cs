@@ -451,7 +451,7 @@ namespace RunUnitTestTemplate
 
                 string devDatabaseConnectionString = oConfig.ParadigmPlusConnectionString;
                 // Set the compiled PK DLL path to the values used by the Update button
-                string compiledPKDLLPath = Path.Combine(oEditorAppObject.UserFilesPath, "Configurators\\PP\\PP1\\pk-1");
+                string compiledPKDLLPath = Path.Combine(oEditorAppObject.UserFilesPath, "Configurators", "PP", "PP1", "pk-1");
 
                 if (!Directory.Exists(compiledPKDLLPath))
                 {
@@ -570,11 +570,11 @@ namespace RunUnitTestTemplate
 
                 if (brandDatabaseType == BrandDatabaseType.MSAccess)
                 {
-                    dataFileName = "paradigmplus.mdb";
+                    dataFileName = "ParadigmPlus.mdb";
                 }
                 else
                 {
-                    dataFileName = "paradigmplus.db3";
+                    dataFileName = "ParadigmPlus.db3";
                 }
 
                 dataSource = Path.Combine(compiledPKDLLPath, dataFileName);

@@ -211,9 +211,9 @@ namespace PKTestAutomation
         {
             string retVal = string.Empty;
 
-            retVal = System.IO.Directory.GetCurrentDirectory() + @"\Configurators\PP\Images";
+            retVal = System.IO.Path.Combine(System.IO.Directory.GetCurrentDirectory(), "Configurators", "PP", "Images");
             if (!string.IsNullOrEmpty(m_oEditorApp?.Config?.DebugAppPath))
-                retVal = System.IO.Path.Combine(m_oEditorApp.Config.DebugAppPath, @"Configurators\PP\Images");
+                retVal = System.IO.Path.Combine(m_oEditorApp.Config.DebugAppPath, "Configurators", "PP", "Images");
 
             if (brand != null && brand.PKVendorBackendName != null)
                 retVal = System.IO.Path.Combine(retVal, brand.PKVendorBackendName);

@@ -22,7 +22,7 @@ namespace ZALDETIA.StockUnitManagement
         {
             // The application configuration is loaded from the path with this configurator
             // subfolder removed.
-            var appConfig = new clsApplicationConfiguration(OverrideBrabeRenPath.Replace("\\Configurators\\PP\\PP1", string.Empty));
+            var appConfig = new clsApplicationConfiguration(OverrideBrabeRenPath.Replace(System.IO.Path.DirectorySeparatorChar + System.IO.Path.Combine("Configurators", "PP", "PP1"), string.Empty));
 
             // make a copy to compare against to cut down on unnecessary writes to the database
             var origUnit = (StockUnit)Unit.Clone();
