@@ -451,7 +451,7 @@ namespace RunUnitTestTemplate
 
                 string devDatabaseConnectionString = oConfig.ParadigmPlusConnectionString;
                 // Set the compiled PK DLL path to the values used by the Update button
-                string compiledPKDLLPath = Path.Combine(oEditorAppObject.UserFilesPath, "Configurators", "PP", "PP1", "pk-1");
+                string compiledPKDLLPath = Path.Combine(oEditorAppObject.UserFilesPath, "Configurators\\PP\\PP1\\pk-1");
 
                 if (!Directory.Exists(compiledPKDLLPath))
                 {

@@ -35,15 +35,15 @@ namespace TrackPointMaintenance
         private ZALDETIA.SchedulerNET.SchedulerConfiguration m_oConfig = null;
 
         // XML file names
-        private static readonly string m_sItemMastersFileName = Path.DirectorySeparatorChar + "Items.xml";
+        private const string m_sItemMastersFileName = @"\Items.xml";
         /// <summary>
-        /// Each name starts with the directory separator because it is added straight onto the folder path held
+        /// Each name starts with a backslash because it is added straight onto the folder path held
         /// in m_sPath.
         /// </summary>
-        private static readonly string m_sItemLocationsFileName = Path.DirectorySeparatorChar + "ItemLocations.xml";
-        private static readonly string m_sVendorPartLocationsFileName = Path.DirectorySeparatorChar + "VendorPartLocations.xml";
-        private static readonly string m_sUnitsOfMeasureFileName = Path.DirectorySeparatorChar + "UnitsOfMeasure.xml";
-        private static readonly string m_sStandardCostsFileName = Path.DirectorySeparatorChar + "StandardCosting.xml";
+        private const string m_sItemLocationsFileName = @"\ItemLocations.xml";
+        private const string m_sVendorPartLocationsFileName = @"\VendorPartLocations.xml";
+        private const string m_sUnitsOfMeasureFileName = @"\UnitsOfMeasure.xml";
+        private const string m_sStandardCostsFileName = @"\StandardCosting.xml";
         private string m_sXMLFilePath = "";
         private string m_sPath = "";
 
@@ -173,7 +173,7 @@ namespace TrackPointMaintenance
                 // The folder is kept without a file name because the change list files are built
                 // from it with the names in the constants.
                 m_sPath = m_sXMLFilePath;
-                m_sXMLFilePath += Path.DirectorySeparatorChar + "MassMaintenance.xml";
+                m_sXMLFilePath += @"\MassMaintenance.xml";
 
                 // The dataset must exist before the controls are initialized, because they all
                 // bind to it.

@@ -247,10 +247,10 @@ namespace PKConformanceRulesLibrary
 
                                 if (pkImagesDirInfo.Exists)
                                 {
-                                    if (File.Exists(pkImagesDirInfo.FullName + Path.DirectorySeparatorChar + imageName))
+                                    if (File.Exists(pkImagesDirInfo.FullName + "\\" + imageName))
                                     {
                                         //Check if the length of the file is zero bytes
-                                        FileInfo imageFileInfo = new FileInfo(pkImagesDirInfo.FullName + Path.DirectorySeparatorChar + imageName);
+                                        FileInfo imageFileInfo = new FileInfo(pkImagesDirInfo.FullName + "\\" + imageName);
 
                                         if (imageFileInfo.Length > 0)
                                         {
