@@ -570,11 +570,11 @@ namespace RunUnitTestTemplate
 
                 if (brandDatabaseType == BrandDatabaseType.MSAccess)
                 {
-                    dataFileName = "paradigmplus.mdb";
+                    dataFileName = "ParadigmPlus.mdb";
                 }
                 else
                 {
-                    dataFileName = "paradigmplus.db3";
+                    dataFileName = "ParadigmPlus.db3";
                 }
 
                 dataSource = Path.Combine(compiledPKDLLPath, dataFileName);
