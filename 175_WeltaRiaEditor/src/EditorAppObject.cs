@@ -339,7 +339,7 @@ namespace WeltaRiaEditor
 
     public string GetPKImagePath(Brand brand)
     {
-      string retval = Path.Combine(ApplicationPath, "Configurators\\PP\\Images");
+      string retval = Path.Combine(ApplicationPath, "Configurators", "PP", "Images");
 
       // Without a brand or backend name, the shared images folder is returned.
       if (brand != null && brand.PKVendorBackendName != null)
