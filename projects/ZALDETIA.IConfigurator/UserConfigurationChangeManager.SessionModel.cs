@@ -59,13 +59,13 @@ namespace WeltaRia
         /// <summary>The changes each workflow kept (serialized with the manager).</summary>
         public UserConfigurationChangeList SuggestedChanges { get; set; } = new UserConfigurationChangeList();
 
-        /// <summary>The workflow being tracked, or None when nothing is.</summary>
+        /// <summary>The workflows being tracked (the flags the caller set up, 293's preference updates and global changes, and those started since), or None when nothing is.</summary>
         public UserConfigurationChangeWorkflows TrackedWorkflow { get; set; }
         public bool Paused { get; set; }
 
         public void StartTracking(UserConfigurationChangeWorkflows workflow = UserConfigurationChangeWorkflows.ChangeWorkflow)
         {
-            TrackedWorkflow = workflow;
+            TrackedWorkflow |= workflow;
             Paused = false;
         }
 
@@ -82,24 +82,22 @@ namespace WeltaRia
 
         public void ResumeTracking(UserConfigurationChangeWorkflows workflow)
         {
-            TrackedWorkflow = workflow;
+            TrackedWorkflow |= workflow;
             Paused = false;
         }
 
         /// <summary>Stops tracking; the workflow's changes kept so far stay.</summary>
         public void CancelTracking(UserConfigurationChangeWorkflows workflow = UserConfigurationChangeWorkflows.None)
         {
-            if (workflow == UserConfigurationChangeWorkflows.None || workflow == TrackedWorkflow)
-            {
-                TrackedWorkflow = UserConfigurationChangeWorkflows.None;
-                Paused = false;
-            }
+            TrackedWorkflow = workflow == UserConfigurationChangeWorkflows.None ? workflow : TrackedWorkflow & ~workflow;
+            Paused = Paused && TrackedWorkflow != UserConfigurationChangeWorkflows.None;
         }
 
         /// <summary>Drops the changes a workflow kept.</summary>
         public void ClearTracking(UserConfigurationChangeWorkflows workflow)
         {
-            SuggestedChanges.RemoveAll(c => c.Workflow == workflow);
+            SuggestedChanges.ForEach(c => c.Workflow &= ~workflow);
+            SuggestedChanges.RemoveAll(c => c.Workflow == UserConfigurationChangeWorkflows.None);
         }
 
         /// <summary>Ends tracking of the workflow (the one tracked when none is named).</summary>
@@ -110,12 +108,12 @@ namespace WeltaRia
 
         public bool HasSuggestedChanges(UserConfigurationChangeWorkflows workflow)
         {
-            return SuggestedChanges.Any(c => c.Workflow == workflow);
+            return SuggestedChanges.Any(c => (c.Workflow & workflow) != 0);
         }
 
         public List<UserConfigurationChange> GetSuggestedChanges(UserConfigurationChangeWorkflows workflow)
         {
-            return SuggestedChanges.Where(c => c.Workflow == workflow).ToList();
+            return SuggestedChanges.Where(c => (c.Workflow & workflow) != 0).ToList();
         }
     }
 }

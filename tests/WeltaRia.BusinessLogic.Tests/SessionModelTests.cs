@@ -39,7 +39,7 @@ namespace WeltaRia.BusinessLogic.Tests
 
             manager.ResumeTracking(UserConfigurationChangeWorkflows.ChangeWorkflowPart2);
             Assert.False(manager.TrackingIsPaused(UserConfigurationChangeWorkflows.MullConfiguration));
-            Assert.Equal(UserConfigurationChangeWorkflows.ChangeWorkflowPart2, manager.TrackedWorkflow);
+            Assert.Equal(UserConfigurationChangeWorkflows.ChangeWorkflow | UserConfigurationChangeWorkflows.ChangeWorkflowPart2, manager.TrackedWorkflow);
         }
     }
 }
