@@ -7,7 +7,8 @@ namespace ZALDETIA.BOMGenerator.GUI
 {
     /// <summary>
     /// A binding list a BindingSource can sort on several properties at once ("A, B DESC"), as
-    /// the base unit selector's grid is sorted. No filter is offered.
+    /// the base unit selector's grid is sorted. No filter is offered (Mono's BindingSource sets an
+    /// empty one on each list it is handed).
     /// </summary>
     public class BindingListView<T> : BindingList<T>, IBindingListView
     {
@@ -15,7 +16,7 @@ namespace ZALDETIA.BOMGenerator.GUI
 
         public bool SupportsAdvancedSorting { get { return true; } }
         public bool SupportsFiltering { get { return false; } }
-        public string Filter { get { return null; } set { throw new NotSupportedException(); } }
+        public string Filter { get { return null; } set { if (!string.IsNullOrEmpty(value)) throw new NotSupportedException(); } }
         public ListSortDescriptionCollection SortDescriptions { get { return sorts; } }
         protected override bool SupportsSortingCore { get { return true; } }
         protected override bool IsSortedCore { get { return sorts != null; } }
