@@ -1,0 +1,117 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using TormeVex.NameValue;
+using TormeVex.Quotation;
+using WeltaRia.PKTestHarness;
+using Xunit;
+
+namespace PKTestHarness.Tests
+{
+    /// <summary>
+    /// The harness's actions on the selected line: the configured part DH1 of the brand of
+    /// NewLineThroughTheConfiguratorTests, made through the configurator of version 101.
+    /// </summary>
+    public class LineActionsTests : IDisposable
+    {
+        private const BindingFlags Private = BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.Static;
+        private readonly NewLineThroughTheConfiguratorTests m_oBrand = new NewLineThroughTheConfiguratorTests();
+        private readonly FormNewTestHarness m_oForm;
+
+        public LineActionsTests()
+        {
+            m_oForm = (FormNewTestHarness)typeof(NewLineThroughTheConfiguratorTests).GetMethod("HarnessOverVersion101", Private).Invoke(m_oBrand, new object[] { "Part#DH1" });
+            typeof(NewLineThroughTheConfiguratorTests).GetMethod("LoadConfiguredPart", Private).Invoke(null, new object[] { m_oForm, "DH1" });
+        }
+
+        public void Dispose()
+        {
+            m_oForm.Dispose();
+            m_oBrand.Dispose();
+        }
+
+        private List<clsLineItemMaster> Lines()
+        {
+            return ((clsQuotation)typeof(FormNewTestHarness).GetField("oQuote", Private).GetValue(m_oForm)).LineItemMasters.Cast<clsLineItemMaster>().ToList();
+        }
+
+        /// <summary>Clicks the item and returns what it showed: a message box's text, or the text of the view's first text box.</summary>
+        private List<string> Click(string item, DialogResult answer = DialogResult.OK)
+        {
+            var menuItem = (ToolStripItem)typeof(FormNewTestHarness).GetField(item, Private).GetValue(m_oForm);
+            var shown = new List<string>();
+            List<string> said = MessageBoxCloser.Answer(() => menuItem.PerformClick(), f =>
+            {
+                shown.Add(f.Controls.Find("richTextBox1", true).Select(c => c.Text).FirstOrDefault());
+                return answer;
+            });
+            return said.Zip(shown, (s, t) => t ?? s).ToList();
+        }
+
+        [Fact]
+        public void CopyAddsTheConfiguratorsCopyOfTheLine()
+        {
+            Assert.Empty(Click("CopyItemButton"));
+            Assert.Equal(new[] { "Double Hung, White", "Double Hung, White" }, Lines().Select(l => l.LineItems[0].Description));
+            Assert.Equal(new[] { 1, 2 }, Lines().Select(l => l.Number));
+        }
+
+        [Fact]
+        public void DeleteRemovesTheLineOnceAgreedTo()
+        {
+            Assert.Equal(new[] { "Delete the selected line?" }, Click("DeleteItemButton", DialogResult.Cancel));
+            Assert.Single(Lines());
+            Click("DeleteItemButton");
+            Assert.Empty(Lines());
+        }
+
+        [Fact]
+        public void ViewDescriptionShowsEachLineItemsDescriptions()
+        {
+            Assert.Contains("Description: Double Hung, White", Click("menuItemViewDesc").Single());
+        }
+
+        [Fact]
+        public void ViewLineItemMasterXmlShowsTheLinesSerialization()
+        {
+            Assert.Equal(Lines()[0].GetSerialization(), Click("menuItemViewLIMXML").Single());
+        }
+
+        [Fact]
+        public void SavePartConfigurationIsRefusedInLocalMode()
+        {
+            Assert.Equal(new[] { "This is not allowed in local mode." }, Click("menuItemSavePartConfig"));
+        }
+
+        [Fact]
+        public void ViewPricingShowsEachLineItemsModifiersAndDiscounts()
+        {
+            clsLineItem item = Lines()[0].LineItems[0];
+            item.Discounts.Add(new clsNameValueVisible("Promo", "5", true));
+            string shown = Click("menuItemViewPricing").Single();
+            Assert.StartsWith("Line " + item.Number, shown);
+            Assert.Contains("Discounts" + Environment.NewLine + "Promo - 5 - True", shown);
+        }
+
+        [Fact]
+        public void ViewExtraDataShowsEachLineItemsExtraData()
+        {
+            Lines()[0].LineItems[0].ExtraData = "<SpecialOrder />";
+            Assert.Equal("<SpecialOrder />" + Environment.NewLine, Click("menuItemViewExtraData").Single());
+        }
+
+        [Fact]
+        public void ViewLeadTimeShowsTheConfiguratorsLeadTimeOfTheLine()
+        {
+            Assert.StartsWith("<leadtime version=\"1.0\"><LI ID=\"" + Lines()[0].LineItems[0].ID + "\"", Click("menuItemViewLeadTime").Single());
+        }
+
+        [Fact]
+        public void AboutShowsTheProgramsName()
+        {
+            Assert.Equal(new[] { "PK Test Harness" }, Click("miAbout"));
+        }
+    }
+}
