@@ -113,5 +113,20 @@ namespace PKTestHarness.Tests
         {
             Assert.Equal(new[] { "PK Test Harness" }, Click("miAbout"));
         }
+
+        [Fact]
+        public void GenerateBOMShowsTheConfiguratorsMultiLevelBOMOfTheLine()
+        {
+            List<string> said = Click("actionsBomGenerateToolStripMenuItem");
+            Assert.StartsWith("Generate BOM: ", said[0]);
+            Assert.StartsWith("<MultiLevelBOM><LineItem ID=\"" + Lines()[0].LineItems[0].ID + "\"", said[1]);
+        }
+
+        [Fact]
+        public void UpdatePKRunsTheLineThroughTheConfiguratorAgain()
+        {
+            Assert.StartsWith("The line was updated to the latest PK.", Click("menuItemUpdatePK").Single());
+            Assert.Equal("Double Hung, White", Lines().Single().LineItems[0].Description);
+        }
     }
 }
