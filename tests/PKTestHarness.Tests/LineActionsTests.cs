@@ -128,5 +128,13 @@ namespace PKTestHarness.Tests
             Assert.StartsWith("The line was updated to the latest PK.", Click("menuItemUpdatePK").Single());
             Assert.Equal("Double Hung, White", Lines().Single().LineItems[0].Description);
         }
+
+        [Fact]
+        public void ManagedAccessoriesOnOkAreTheQuotesAndEachLineIsConfiguredAgain()
+        {
+            Assert.Equal(new[] { "Managed Accessories" }, Click("ManagedAccessoriesButton"));
+            Assert.True(((clsQuotation)typeof(FormNewTestHarness).GetField("oQuote", Private).GetValue(m_oForm)).ManagedAccessoriesDirty);
+            Assert.Equal("Double Hung, White", Lines().Single().LineItems[0].Description);
+        }
     }
 }
