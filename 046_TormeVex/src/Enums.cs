@@ -499,11 +499,12 @@ namespace TormeVex
         WindowAndDoor,
         WindowOrDoor,
         SunRoom,
-        Sunroom,
-        ccWindow,
-        ccSunRoom,
         SingleWindow,
         Stairs,
+        // Other versions' names of the window and door and the sun room classes (272 stamps its lines ccWindow and checks WindowAndDoor).
+        Sunroom = SunRoom,
+        ccWindow = WindowAndDoor,
+        ccSunRoom = SunRoom,
     }
     
     public enum ConfiguratorPreferenceType
