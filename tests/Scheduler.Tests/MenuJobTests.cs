@@ -1,0 +1,87 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using Xunit;
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    public partial class ScreenData
+    {
+        public override InventoryManager.InventoryItem GetInventoryItem(int ItemMasterID)
+        {
+            return Items.SingleOrDefault(i => i.ItemID == ItemMasterID);
+        }
+    }
+
+    /// <summary>The main window's jobs the other files leave: Landed Cost Templates, Edit Shipment and the scans' Undo.</summary>
+    public partial class ScreenTests
+    {
+        private static void ClickUndo(Form scan, string entry)
+        {
+            ContextMenuStrip undo = (ContextMenuStrip)scan.GetType().GetField("mnuUndo", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(scan);
+            typeof(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(undo,
+                new object[] { new ToolStripItemClickedEventArgs(undo.Items.Cast<ToolStripItem>().Single(i => i.Text == entry)) });
+        }
+
+        [Fact]
+        public void TheLandedCostTemplatesShowWhyTheyCannotLoadInTheErrorDialog()
+        {
+            string error = null;
+            List<string> dialogs = MessageBoxCloser.Answer(() => m_oWindow.OpenScreen("Purchasing/Landed Cost Templates").Dispose(), dialog =>
+            {
+                error = dialog.Controls.Find("textError", true).Single().Text;
+                return DialogResult.OK;
+            });
+
+            Assert.Equal(new[] { "Error" }, dialogs);
+            Assert.Contains("ConnectionString", error);
+        }
+
+        [Fact]
+        public void EditShipmentOpensTheCheckedShipmentWithItsGroupsAndSavesItUnderItsOwnName()
+        {
+            DataTable shipments = ScreenData.Table("ID", "ShipmentNumber", "Name", "LastUpdated", "TrailerType", "TrailerCapacity");
+            shipments.Rows.Add(8, 12, "North route", new DateTime(2026, 3, 2), "Flatbed", 40);
+            m_oData.Procedures["GetShipmentsByIDs"] = shipments;
+            DataTable groups = ScreenData.Table("ID", "WorkOrderGroupNumber", "DropNumber", "Quantity");
+            groups.Rows.Add(4, "5001", 1, 2);
+            m_oData.Procedures["GetWorkOrderGroupsForShipment"] = groups;
+
+            Form form = null;
+            MessageBoxCloser.Answer(() => form = (Form)m_oWindow.OpenScreen("Shipping/Edit Shipment"), dialog =>
+            {
+                Find<CheckedListBox>(dialog, "clbShipments").SetItemChecked(0, true);
+                return DialogResult.OK;
+            });
+            using (form)
+            {
+                Assert.Equal("Edit Shipment 12", form.Text);
+                Assert.Equal("North route", Find<TextBox>(form, "txtShipmentName").Text);
+                Assert.Equal(new[] { "5001" }, Find<ListView>(form, "lvWorkOrderGroups").Items.Cast<ListViewItem>().Select(i => i.Text));
+                Find<Button>(form, "btnSave").PerformClick();
+            }
+            Assert.Equal(new[] { "save shipment North route: 5001 drop 1 qty 2 windows 0 by " }, m_oData.Writes);
+        }
+
+        [Fact]
+        public void UndoingAnInventoryAdjustmentPutsTheQuantityBack()
+        {
+            m_oData.Items.Add(new InventoryManager.InventoryItem { ItemID = 31, Code = "GL-100", Description = "Clear glass",
+                ItemLocations = new InventoryManager.ItemLocationList { new InventoryManager.ItemLocation { ItemMasterID = 31, BranchID = 2, Branch = "Main", QuantityOnHand = 10 } } });
+
+            using (Form adjustment = (Form)m_oWindow.OpenScreen("Bar Coding/Inventory Adjustment"))
+            {
+                Find<ComboBox>(adjustment, "cboLocation").SelectedIndex = 1;
+                Find<ComboBox>(adjustment, "cboDirection").SelectedItem = InventoryManager.QuantityAdjustmentDirection.Subtract;
+                Scan(adjustment, "GL-100|4");
+                List<string> said = MessageBoxCloser.Answer(() => ClickUndo(adjustment, "GL-100"), dialog => DialogResult.OK);
+
+                Assert.Equal(new[] { "The scan for part GL-100 has been undone." }, said);
+            }
+            Assert.Equal(new[] { "adjust 31@2 OnHandQuantity by -4 (Damaged)", "adjust 31@2 OnHandQuantity by 4 (Damaged)" }, m_oData.Writes);
+        }
+    }
+}
