@@ -4,6 +4,7 @@ using System.Data;
 using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
+using TormeVex.Scheduling;
 using Xunit;
 
 namespace ZALDETIA.SchedulerNET.Tests
@@ -13,6 +14,17 @@ namespace ZALDETIA.SchedulerNET.Tests
         public override InventoryManager.InventoryItem GetInventoryItem(int ItemMasterID)
         {
             return Items.SingleOrDefault(i => i.ItemID == ItemMasterID);
+        }
+
+        public override bool UndoScanInventoryRequest(BarCoding.InventoryRequestStackInfo Request, ref string Message)
+        {
+            Writes.Add("undo " + Request);
+            return true;
+        }
+
+        public override void DeleteReturnedUnitInfo(int ReturnedUnitID)
+        {
+            Writes.Add("delete return " + ReturnedUnitID);
         }
     }
 
@@ -82,6 +94,40 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(new[] { "The scan for part GL-100 has been undone." }, said);
             }
             Assert.Equal(new[] { "adjust 31@2 OnHandQuantity by -4 (Damaged)", "adjust 31@2 OnHandQuantity by 4 (Damaged)" }, m_oData.Writes);
+        }
+
+        [Fact]
+        public void UndoingAnInventoryRequestRemovesTheRequisition()
+        {
+            m_oData.Items.Add(new InventoryManager.InventoryItem { ItemID = 31, Code = "GL-100", Description = "Clear glass", UnitOfStock = "Each",
+                ItemLocations = new InventoryManager.ItemLocationList { new InventoryManager.ItemLocation { ItemMasterID = 31, BranchID = 2, Branch = "Main", QuantityOnHand = 10 } } });
+
+            using (Form request = (Form)m_oWindow.OpenScreen("Bar Coding/Inventory Request"))
+            {
+                Scan(request, "GL-100|3");
+                ClickUndo(request, "INT55: 3 GL-100");
+                Assert.Equal("Internal requisition INT55 successfully removed", Find<Label>(request, "lblScanStatus").Text);
+            }
+            Assert.Equal(new[] { "request 3 of GL-100 in unit 1 to 2", "undo INT55: 3 GL-100" }, m_oData.Writes);
+        }
+
+        [Fact]
+        public void UndoingAReceivedReturnDeletesItAndPutsTheWorkOrderBack()
+        {
+            m_oData.ReturnOrders.Add(new WorkOrder { WorkOrderID = "41", WorkOrderNumber = "2001 1of1", IsReturn = true, Location = "Dock" });
+
+            using (Form returns = (Form)m_oWindow.OpenScreen("Bar Coding/Receive Returns"))
+            {
+                Scan(returns, "2001");
+                Find<ComboBox>(returns, "cboLocation").SelectedIndex = 0;
+                Find<TextBox>(returns, "txtReason").Text = "Wrong size";
+                Find<Button>(returns, "btnCommit").PerformClick();
+                m_oData.Writes.Clear();
+                List<string> said = MessageBoxCloser.Answer(() => ClickUndo(returns, "2001 1of1"), dialog => DialogResult.OK);
+
+                Assert.Equal(new[] { "2001 1of1 has been undone." }, said);
+            }
+            Assert.Equal(new[] { "delete return 7", "work order 41 returned unit 0", "move 2001 1of1 to Dock" }, m_oData.Writes);
         }
     }
 }
