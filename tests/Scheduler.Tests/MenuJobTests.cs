@@ -129,5 +129,25 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
             Assert.Equal(new[] { "delete return 7", "work order 41 returned unit 0", "move 2001 1of1 to Dock" }, m_oData.Writes);
         }
+
+        [Fact]
+        public void SavingTheSalesOrdersInvoiceSavesItWithWhatItBills()
+        {
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-7", ClientName = "Harbor Homes" };
+            m_oData.SalesOrders.Add(order);
+            TormeVex.Invoicing.Invoice invoice = new TormeVex.Invoicing.Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID, InvoiceNumber = "1001", InvoiceDate = new DateTime(2026, 3, 2) };
+            invoice.LineItems.Add(new TormeVex.Invoicing.LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 2, QuantityShipped = 2, DealerPrice = 50, DealerExtendedPrice = 100 });
+            m_oData.Invoices.Add(invoice.InvoiceID, invoice);
+
+            List<string> said = MessageBoxCloser.Answer(() =>
+            {
+                Control screen = m_oWindow.OpenScreen("Invoicing/Invoices");
+                Find<Invoicing.InvoiceSearchControl>(screen, "invoiceSearchControl1").DoSearch();
+                Find<ToolStrip>(screen, "adddelToolbar").Items["btnSave"].PerformClick();
+            }, dialog => DialogResult.OK);
+
+            Assert.Equal(new string[0], said);
+            Assert.Equal(100, m_oData.SavedInvoices.Single().SubTotal);
+        }
     }
 }
