@@ -149,5 +149,22 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal(new string[0], said);
             Assert.Equal(100, m_oData.SavedInvoices.Single().SubTotal);
         }
+
+        [Fact]
+        public void AnEditedTrailerIsSavedUnderItsOwnID()
+        {
+            m_oData.User.SecurityXML = "<ZALDETIASecurity><MPShpEditTrail Value=\"1\" /></ZALDETIASecurity>";
+            m_oData.Trucks.Add(new Truck { ID = 1, Name = "T-48", Capacity = 42000, BranchID = 5, BranchName = "South" });
+
+            Control trailers = m_oWindow.OpenScreen("Shipping/Trailers");
+            Find<ListView>(trailers, "lvTrailers").Items[0].Selected = true;
+            MessageBoxCloser.Answer(() => Find<ToolStrip>(trailers, "ToolStrip1").Items["btnEdit"].PerformClick(), dialog =>
+            {
+                Find<TextBox>(dialog, "txtCapacity").Text = "50000";
+                Find<Button>(dialog, "btnOK").PerformClick();
+                return dialog.DialogResult;
+            });
+            Assert.Equal(new[] { "save trailer 1 T-48 50000 branch 5" }, m_oData.Writes);
+        }
     }
 }
