@@ -22,13 +22,18 @@ namespace ZALDETIA.SchedulerNET.Tests
             return true;
         }
 
+        public override void SetInvoiceAsPrinted(TormeVex.Invoicing.IPrintableInvoice Invoice, System.Data.SqlClient.SqlConnection Connection = null)
+        {
+            Writes.Add("printed " + ((TormeVex.Invoicing.Invoice)Invoice).InvoiceNumber);
+        }
+
         public override void DeleteReturnedUnitInfo(int ReturnedUnitID)
         {
             Writes.Add("delete return " + ReturnedUnitID);
         }
     }
 
-    /// <summary>The main window's jobs the other files leave: Landed Cost Templates, Edit Shipment and the scans' Undo.</summary>
+    /// <summary>The main window's jobs the other files leave: Landed Cost Templates, Edit Shipment, the scans' Undo, the invoice's Save and Print, the trailers' Edit.</summary>
     public partial class ScreenTests
     {
         private static void ClickUndo(Form scan, string entry)
@@ -42,10 +47,14 @@ namespace ZALDETIA.SchedulerNET.Tests
         public void TheLandedCostTemplatesShowWhyTheyCannotLoadInTheErrorDialog()
         {
             string error = null;
-            List<string> dialogs = MessageBoxCloser.Answer(() => m_oWindow.OpenScreen("Purchasing/Landed Cost Templates").Dispose(), dialog =>
+            List<string> dialogs = MessageBoxCloser.Answer(() =>
             {
-                error = dialog.Controls.Find("textError", true).Single().Text;
-                return DialogResult.OK;
+                m_oWindow.OpenScreen("Purchasing/Landed Cost Templates").Dispose();
+                Application.DoEvents();
+            }, dialog =>
+            {
+                error = error ?? dialog.Controls.Find("textError", true).Single().Text;
+                return DialogResult.Cancel;
             });
 
             Assert.Equal(new[] { "Error" }, dialogs);
@@ -130,23 +139,45 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal(new[] { "delete return 7", "work order 41 returned unit 0", "move 2001 1of1 to Dock" }, m_oData.Writes);
         }
 
+        private Control InvoicesOfOneSalesOrder(TormeVex.Invoicing.Invoice invoice)
+        {
+            SalesOrder order = new SalesOrder { QuoteID = invoice.QuoteID, SalesOrderNumber = "SO-7", ClientName = "Harbor Homes" };
+            m_oData.SalesOrders.Add(order);
+            invoice.LineItems.Add(new TormeVex.Invoicing.LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 2, QuantityShipped = 2, DealerPrice = 50, DealerExtendedPrice = 100 });
+            m_oData.Invoices.Add(invoice.InvoiceID, invoice);
+            Control screen = null;
+            MessageBoxCloser.Answer(() =>
+            {
+                screen = m_oWindow.OpenScreen("Invoicing/Invoices");
+                Find<Invoicing.InvoiceSearchControl>(screen, "invoiceSearchControl1").DoSearch();
+            }, dialog => DialogResult.OK);
+            return screen;
+        }
+
+        [Fact]
+        public void PrintingAnInvoiceMarksItPrintedWritesItsDataAndOffersItsReports()
+        {
+            TormeVex.Invoicing.Invoice invoice = new TormeVex.Invoicing.Invoice { InvoiceID = Guid.NewGuid(), QuoteID = Guid.NewGuid(), InvoiceNumber = "1001", InvoiceDate = new DateTime(2026, 3, 2) };
+            Control screen = InvoicesOfOneSalesOrder(invoice);
+            m_oData.ScheduleReports.Add(new SchedulerActiveReport { Name = "Invoice", ReportType = SchedulerActiveReportTypes.Invoice });
+            string data = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(typeof(BaseDataAccess).Assembly.Location), invoice.InvoiceID + ".xml");
+            m_oData.Writes.Clear();
+
+            List<string> said = MessageBoxCloser.Answer(() => Find<ToolStrip>(screen, "adddelToolbar").Items["btnPrint"].PerformClick(), dialog => DialogResult.Cancel);
+
+            Assert.Equal(new[] { "Choose Reports" }, said);
+            Assert.Equal(new[] { "printed 1001" }, m_oData.Writes);
+            Assert.Contains("1001", System.IO.File.ReadAllText(data));
+            System.IO.File.Delete(data);
+        }
+
         [Fact]
         public void SavingTheSalesOrdersInvoiceSavesItWithWhatItBills()
         {
-            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-7", ClientName = "Harbor Homes" };
-            m_oData.SalesOrders.Add(order);
-            TormeVex.Invoicing.Invoice invoice = new TormeVex.Invoicing.Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID, InvoiceNumber = "1001", InvoiceDate = new DateTime(2026, 3, 2) };
-            invoice.LineItems.Add(new TormeVex.Invoicing.LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 2, QuantityShipped = 2, DealerPrice = 50, DealerExtendedPrice = 100 });
-            m_oData.Invoices.Add(invoice.InvoiceID, invoice);
+            Control screen = InvoicesOfOneSalesOrder(new TormeVex.Invoicing.Invoice { InvoiceID = Guid.NewGuid(), QuoteID = Guid.NewGuid(), InvoiceNumber = "1001", InvoiceDate = new DateTime(2026, 3, 2) });
+            List<string> said = MessageBoxCloser.Answer(() => Find<ToolStrip>(screen, "adddelToolbar").Items["btnSave"].PerformClick(), dialog => DialogResult.OK);
 
-            List<string> said = MessageBoxCloser.Answer(() =>
-            {
-                Control screen = m_oWindow.OpenScreen("Invoicing/Invoices");
-                Find<Invoicing.InvoiceSearchControl>(screen, "invoiceSearchControl1").DoSearch();
-                Find<ToolStrip>(screen, "adddelToolbar").Items["btnSave"].PerformClick();
-            }, dialog => DialogResult.OK);
-
-            Assert.Equal(new string[0], said);
+            Assert.Empty(said);
             Assert.Equal(100, m_oData.SavedInvoices.Single().SubTotal);
         }
 
