@@ -18,7 +18,7 @@ namespace PKTestHarness.Tests
     {
         private const BindingFlags Private = BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.Static;
         private readonly NewLineThroughTheConfiguratorTests m_oBrand = new NewLineThroughTheConfiguratorTests();
-        private readonly FormNewTestHarness m_oForm;
+        internal readonly FormNewTestHarness m_oForm;
 
         public LineActionsTests()
         {
@@ -32,13 +32,13 @@ namespace PKTestHarness.Tests
             m_oBrand.Dispose();
         }
 
-        private List<clsLineItemMaster> Lines()
+        internal List<clsLineItemMaster> Lines()
         {
             return ((clsQuotation)typeof(FormNewTestHarness).GetField("oQuote", Private).GetValue(m_oForm)).LineItemMasters.Cast<clsLineItemMaster>().ToList();
         }
 
         /// <summary>Clicks the item and returns what it showed: a message box's text, or the text of the view's first text box.</summary>
-        private List<string> Click(string item, DialogResult answer = DialogResult.OK)
+        internal List<string> Click(string item, DialogResult answer = DialogResult.OK)
         {
             var menuItem = (ToolStripItem)typeof(FormNewTestHarness).GetField(item, Private).GetValue(m_oForm);
             var shown = new List<string>();
