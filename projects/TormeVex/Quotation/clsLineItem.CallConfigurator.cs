@@ -1,4 +1,3 @@
-using System.Linq;
 using System.Xml.Linq;
 
 namespace TormeVex.Quotation
@@ -34,27 +33,10 @@ namespace TormeVex.Quotation
         /// <summary>Reads what GetSerialization wrote into this line.</summary>
         public void LoadSerialization(string serialization)
         {
-            clsLineItemMaster holder = new clsLineItemMaster();
-            XElement master = XElement.Parse(holder.GetSerialization());
-            master.Add(XElement.Parse(serialization));
-            holder.LoadSerialization(master.ToString(SaveOptions.DisableFormatting));
-            clsLineItem read = holder.LineItems[0];
-            LineItemID = read.LineItemID;
-            Number = read.Number;
-            Description = read.Description;
-            productionStatus = read.productionStatus;
-            LeadTime = read.LeadTime;
-            PurchasingLeadTime = read.PurchasingLeadTime;
-            ExtraFields[0] = read.ExtraFields[0];
-            ExtraFields[1] = read.ExtraFields[1];
-            POLineItem = read.POLineItem;
-            foreach (string name in clsLineItemMaster.LineItemPrices.Concat(clsLineItemMaster.LineItemMods))
-                typeof(clsLineItem).GetProperty(name).SetValue(this, typeof(clsLineItem).GetProperty(name).GetValue(read));
-            SerializedDrawingPrimes = read.SerializedDrawingPrimes;
-            BOMXML = read.BOMXML;
-            ExtraDataNative = read.ExtraDataNative;
+            System.Xml.XmlDocument doc = new System.Xml.XmlDocument();
+            doc.LoadXml(serialization);
             LineItems.Clear();
-            LineItems.AddRange(read.LineItems);
+            clsLineItemMaster.ReadLineItem(doc.DocumentElement, this);
         }
     }
 }

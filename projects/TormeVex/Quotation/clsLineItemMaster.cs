@@ -194,12 +194,12 @@ namespace TormeVex.Quotation
         }
 
         /// <summary>The line item's prices and price overrides that the serialization carries.</summary>
-        internal static readonly string[] LineItemPrices = { "DealerPrice", "CustomerPrice", "ListPrice", "CustomerListPrice", "ManufacturerPrice",
+        private static readonly string[] LineItemPrices = { "DealerPrice", "CustomerPrice", "ListPrice", "CustomerListPrice", "ManufacturerPrice",
             "DealerExtendedPrice", "CustomerExtendedPrice", "OriginalDealerPrice", "OriginalCustomerPrice", "OriginalListPrice",
             "OverrideDealerPrice", "OverrideCustomerPrice", "OverrideDealerDiscount" };
 
         /// <summary>The line item's price modifiers (with their override types), customer price modifiers, discounts and cost modifiers.</summary>
-        internal static readonly string[] LineItemMods = { "PricingModifiers", "PricingModifiersCustomer", "Discounts", "CostMods" };
+        private static readonly string[] LineItemMods = { "PricingModifiers", "PricingModifiersCustomer", "Discounts", "CostMods" };
 
         private static void WriteDrawing(XmlElement element, MemoryStream drawing)
         {
@@ -251,7 +251,7 @@ namespace TormeVex.Quotation
                 }
                 else if (child.Name == "LineItem")
                 {
-                    LineItems.Add(ReadLineItem(child));
+                    LineItems.Add(ReadLineItem(child, new clsLineItem()));
                 }
                 else if (child.Name == "LineItemMaster")
                 {
@@ -262,9 +262,9 @@ namespace TormeVex.Quotation
             }
         }
 
-        private static clsLineItem ReadLineItem(XmlElement element)
+        /// <summary>Reads a &lt;LineItem&gt; element into the line item given (a new one, or the line that loads its own serialization).</summary>
+        internal static clsLineItem ReadLineItem(XmlElement element, clsLineItem item)
         {
-            clsLineItem item = new clsLineItem();
             item.LineItemID = new Guid(element.GetAttribute("ID"));
             item.Number = XmlConvert.ToInt32(element.GetAttribute("Number"));
             item.Description = element.GetAttribute("Description");
@@ -299,7 +299,7 @@ namespace TormeVex.Quotation
             }
             foreach (XmlElement sub in element.ChildNodes)
             {
-                item.LineItems.Add(ReadLineItem(sub));
+                item.LineItems.Add(ReadLineItem(sub, new clsLineItem()));
             }
             return item;
         }
