@@ -63,8 +63,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "CustomStoredProcedureToExecuteOnProjectSQLSave": CustomStoredProcedureToExecuteOnProjectSQLSave = sValue; break;
                 case "QuoteArchiveSearchFields": QuoteArchiveSearchFields = sValue; break;
                 case "DuplicateClientCheckFields":
-                    DuplicateClientCheckFields = new List<string>(sValue.Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries));
-                    DuplicateClientCheckFields = DuplicateClientCheckFields.ConvertAll(s => s.Trim());
+                    DuplicateClientCheckFields = new List<string>(sValue.Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries)).ConvertAll(s => s.Trim());
                     break;
                 case "SeparationMode":
                     TormeVex.SeparationMode.SeparationMode eMode;
