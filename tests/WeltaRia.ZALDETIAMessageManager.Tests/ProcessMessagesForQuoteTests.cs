@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Data.SQLite;
 using System.IO;
+using System.Net;
 using TormeVex;
 using TormeVex.Brands;
 using TormeVex.Quotation;
@@ -16,28 +17,37 @@ namespace WeltaRia.ZALDETIAMessageManager.Tests
     public class ProcessMessagesForQuoteTests : IDisposable
     {
         private readonly string folder = Path.Combine(Path.GetTempPath(), "msgmgr" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+        private HttpListener server;
 
         public void Dispose()
         {
+            server?.Stop();
             SQLiteConnection.ClearAllPools();
             Directory.Delete(folder, true);
         }
 
-        /// <summary>A downloaded message, as the server writes it (173's updatequote), updates the local quote.</summary>
+        /// <summary>The server's message (173's updatequote), downloaded as the vendor host asks for the quote, updates the local quote.</summary>
         [Fact]
-        public void TheServersUpdateQuoteMessageChangesTheLocalQuote()
+        public void TheServersUpdateQuoteMessageIsDownloadedAndChangesTheLocalQuote()
         {
-            Directory.CreateDirectory(folder);
+            Directory.CreateDirectory(folder + "Messages");
             Guid user = Guid.NewGuid();
             clsDataAccess store = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, user, new LocalDataAccessConfiguration(), new CacheOptions { Enabled = true });
             clsQuotation quote = new clsQuotation { QuotationID = Guid.NewGuid(), ClientID = Guid.NewGuid() };
             Guid history;
             store.AddSmartQuote(quote, Guid.Empty, out history);
-            store.SaveMessages(new List<Message> { new Message { MessageID = Guid.NewGuid(), UserID = user, MessageDate = DateTime.Now, BackGroundProcessing = true,
-                MessageText = "<ZALDETIAMessage type=\"updatequote\"><messagedata><usermessage>Quote 7 updated</usermessage><updatedatabase><quote><quoteid>" + quote.QuotationID +
-                    "</quoteid><quotenumber>7</quotenumber><ponumber>PO-7</ponumber></quote></updatedatabase></messagedata><backgroundprocessing>True</backgroundprocessing></ZALDETIAMessage>" } });
+            File.WriteAllText(folder + "Messages/" + user + ".txt",
+                "<ZALDETIAMessage type=\"updatequote\"><messagedata><usermessage>Quote 7 updated</usermessage><updatedatabase><quote><quoteid>" + quote.QuotationID +
+                    "</quoteid><quotenumber>7</quotenumber><ponumber>PO-7</ponumber></quote></updatedatabase></messagedata><backgroundprocessing>True</backgroundprocessing></ZALDETIAMessage>");
+            int port = SoapService.FreePort();
+            server = new BaseCampWebServices.Program(folder).Start("http://127.0.0.1:" + port + "/");
+            File.WriteAllText(folder + "BraberenIP.config", "<config><servers RemoteServer1=\"http://127.0.0.1:" + port + "\" QuoteService=\"/QuoteService.asmx\" /></config>");
+            clsUser signedIn = new clsUser { UserID = user };
+            clsApplicationObject appObject = new clsApplicationObject { User = signedIn, LocalDataAccess = store,
+                RemoteDataAccess = new ZALDETIA.RemoteDataAccess.RemoteDataAccess(new clsApplicationConfiguration(folder), signedIn) };
 
-            clsApplicationObject appObject = new clsApplicationObject { User = new clsUser(), LocalDataAccess = store };
+            Assert.True(new DownloadMessagesForQuote(quote.QuotationID, appObject).DownloadMessages());
+            Assert.False(File.Exists(folder + "Messages/" + user + ".txt"));
             Assert.True(new ProcessMessagesForQuote(quote.QuotationID, appObject).ProcessMessages());
 
             clsQuotation loaded = new clsQuotation { QuotationID = quote.QuotationID };
