@@ -18,5 +18,23 @@ namespace ZALDETIA.InventoryControl.Tests
 					tree.Nodes.Cast<TreeNode>().Select(n => n.Text));
 			}
 		}
+
+		/// <summary>A double click on an entry shows its name.</summary>
+		[Fact]
+		public void DoubleClickingAnEntryShowsItsName()
+		{
+			using (var form = new Form())
+			using (var setup = new SetupInventory())
+			{
+				form.Controls.Add(setup);
+				setup.Initialize(true);
+				form.Show();
+				TreeView tree = setup.Controls[0].Controls.OfType<TreeView>().Single();
+				tree.SelectedNode = tree.Nodes[1];
+				string shown = MessageBoxCloser.Run(() => typeof(Control).GetMethod("OnDoubleClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+					.Invoke(tree, new object[] { System.EventArgs.Empty }));
+				Assert.Equal("Item 2", shown);
+			}
+		}
 	}
 }
