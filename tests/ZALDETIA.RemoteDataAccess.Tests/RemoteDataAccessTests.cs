@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Net;
 using TormeVex;
 using TormeVex.Quotation;
@@ -46,9 +47,55 @@ namespace ZALDETIA.RemoteDataAccess.Tests
             Assert.Equal(oSaved.QuoteHeader.QuoteHeaderXML, oQuote.QuoteHeader.QuoteHeaderXML);
         }
 
+        /// <summary>155's legacy line options: the brand's lookups go to the server and come back filled, with the version's backend and display names.</summary>
+        [Fact]
+        public void ABrandsLookupsComeBackWithItsBackendAndDisplayNames()
+        {
+            File.WriteAllText(Path.Combine(m_sData, "Brands.xml"), "<Brands><Brand ID=\"3\" BackendName=\"Harbor\" DisplayName=\"Harbor Windows\" /></Brands>");
+            var lookups = new BrandParadigmPlusVersionDatabaseInfo(BrandParadigmPlusVersionDatabaseInfoContext.Local);
+            var template = new BrandedParadigmPlusDatabaseInfo(BrandedParadigmPlusDatabaseInfoType.Template, 2, 5);
+            lookups.AddInfo(template, new System.Data.DataTable().NewRow());
+            string[] details = null;
+
+            Assert.Equal(ReturnCodes.Success, m_oRemote.RetrievePPDBBackendInfo(3, 12, lookups, ref details));
+
+            Assert.Equal(new[] { "12", "Harbor", "Harbor Windows" }, details);
+            Assert.Equal(string.Empty, template.AnswerOutput);
+        }
+
+        /// <summary>The quote load's second try (SimpleQuoteOperations): any answer of the server counts, none does not.</summary>
+        [Fact]
+        public void TheServerConnectionIsThereWhileTheServerAnswers()
+        {
+            Assert.True(m_oRemote.HaveServerConnection("/SecureService.asmx"));
+            m_oServer.Stop();
+            Assert.False(m_oRemote.HaveServerConnection("/SecureService.asmx"));
+        }
+
+        /// <summary>232's shipping notes: the client's notes the service sends, for the signed-in user.</summary>
+        [Fact]
+        public void AClientsNotesAreReadForTheUser()
+        {
+            var requests = new System.Collections.Generic.List<string>();
+            HttpListener notes;
+            int port = SoapService.Start(requests, "<FillClientNotesResponse xmlns=\"http://tempuri.org/\"><FillClientNotesResult>Success</FillClientNotesResult>"
+                + "<clientNotes><ClientNote><Note>Shipping note: dock 4</Note></ClientNote></clientNotes></FillClientNotesResponse>", out notes);
+            File.WriteAllText(Path.Combine(m_sData, "BraberenIP.config"),
+                "<config><servers RemoteServer1=\"http://127.0.0.1:" + port + "\" QuoteService=\"/QuoteService.asmx\" /></config>");
+            var user = new clsUser { UserID = Guid.NewGuid() };
+            ClientNoteList list = null;
+
+            Assert.Equal(ReturnCodes.Success, new RemoteDataAccess(new clsApplicationConfiguration(m_sData), user).FillClientNotes(ref list, Guid.Empty, Guid.NewGuid()));
+            notes.Stop();
+
+            Assert.Equal("Shipping note: dock 4", list.Single().Note);
+            Assert.Contains("<userID>" + user.UserID + "</userID>", requests.Single());
+        }
+
         public void Dispose()
         {
-            m_oServer.Stop();
+            if (m_oServer.IsListening)
+                m_oServer.Stop();
             Directory.Delete(m_sData, true);
         }
     }
