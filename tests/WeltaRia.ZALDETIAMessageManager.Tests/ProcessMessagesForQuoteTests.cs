@@ -1,7 +1,7 @@
 using System;
-using System.Collections.Generic;
 using System.Data.SQLite;
 using System.IO;
+using System.Linq;
 using System.Net;
 using TormeVex;
 using TormeVex.Brands;
@@ -14,14 +14,30 @@ using ZALDETIA.User;
 
 namespace WeltaRia.ZALDETIAMessageManager.Tests
 {
+    /// <summary>The vendor host's quote messages and upload, against the web services' stand-in and a local store.</summary>
     public class ProcessMessagesForQuoteTests : IDisposable
     {
         private readonly string folder = Path.Combine(Path.GetTempPath(), "msgmgr" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
-        private HttpListener server;
+        private readonly Guid user = Guid.NewGuid();
+        private readonly HttpListener server;
+        private readonly clsDataAccess store;
+        private readonly clsApplicationObject appObject;
+
+        public ProcessMessagesForQuoteTests()
+        {
+            Directory.CreateDirectory(folder + "Messages");
+            store = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, user, new LocalDataAccessConfiguration(), new CacheOptions { Enabled = true });
+            int port = SoapService.FreePort();
+            server = new BaseCampWebServices.Program(folder).Start("http://127.0.0.1:" + port + "/");
+            File.WriteAllText(folder + "BraberenIP.config", "<config><servers RemoteServer1=\"http://127.0.0.1:" + port + "\" QuoteService=\"/QuoteService.asmx\" /></config>");
+            clsUser signedIn = new clsUser { UserID = user };
+            appObject = new clsApplicationObject { User = signedIn, LocalDataAccess = store,
+                RemoteDataAccess = new ZALDETIA.RemoteDataAccess.RemoteDataAccess(new clsApplicationConfiguration(folder), signedIn) };
+        }
 
         public void Dispose()
         {
-            server?.Stop();
+            server.Stop();
             SQLiteConnection.ClearAllPools();
             Directory.Delete(folder, true);
         }
@@ -30,21 +46,12 @@ namespace WeltaRia.ZALDETIAMessageManager.Tests
         [Fact]
         public void TheServersUpdateQuoteMessageIsDownloadedAndChangesTheLocalQuote()
         {
-            Directory.CreateDirectory(folder + "Messages");
-            Guid user = Guid.NewGuid();
-            clsDataAccess store = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, user, new LocalDataAccessConfiguration(), new CacheOptions { Enabled = true });
             clsQuotation quote = new clsQuotation { QuotationID = Guid.NewGuid(), ClientID = Guid.NewGuid() };
             Guid history;
             store.AddSmartQuote(quote, Guid.Empty, out history);
             File.WriteAllText(folder + "Messages/" + user + ".txt",
                 "<ZALDETIAMessage type=\"updatequote\"><messagedata><usermessage>Quote 7 updated</usermessage><updatedatabase><quote><quoteid>" + quote.QuotationID +
                     "</quoteid><quotenumber>7</quotenumber><ponumber>PO-7</ponumber></quote></updatedatabase></messagedata><backgroundprocessing>True</backgroundprocessing></ZALDETIAMessage>");
-            int port = SoapService.FreePort();
-            server = new BaseCampWebServices.Program(folder).Start("http://127.0.0.1:" + port + "/");
-            File.WriteAllText(folder + "BraberenIP.config", "<config><servers RemoteServer1=\"http://127.0.0.1:" + port + "\" QuoteService=\"/QuoteService.asmx\" /></config>");
-            clsUser signedIn = new clsUser { UserID = user };
-            clsApplicationObject appObject = new clsApplicationObject { User = signedIn, LocalDataAccess = store,
-                RemoteDataAccess = new ZALDETIA.RemoteDataAccess.RemoteDataAccess(new clsApplicationConfiguration(folder), signedIn) };
 
             Assert.True(new DownloadMessagesForQuote(quote.QuotationID, appObject).DownloadMessages());
             Assert.False(File.Exists(folder + "Messages/" + user + ".txt"));
@@ -54,6 +61,20 @@ namespace WeltaRia.ZALDETIAMessageManager.Tests
             Assert.True(store.LoadQuote(ref loaded));
             Assert.Equal("PO-7", loaded.PONumber);
             Assert.True(store.GetMessagesForQuote(quote.QuotationID)[0].ProcessingFinished);
+        }
+
+        /// <summary>An upload the server refuses (it knows no such user) is reported, and the quote stays changed on this machine.</summary>
+        [Fact]
+        public void AnUploadTheServerRefusesIsReportedAndTheQuoteStaysChanged()
+        {
+            clsQuotation quote = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house" };
+            store.AddSmartQuote(quote, user, false, LocalQuoteDirtyBit.Changed);
+            using (UploadQuoteThread upload = new UploadQuoteThread(appObject, null))
+            {
+                Assert.False(upload.DoProcessQuote(quote.QuotationID, true));
+                Assert.Equal("The server refused quote " + quote.QuotationID + ": BadUserID", upload.ErrorMessages.Single());
+            }
+            Assert.Equal(LocalQuoteDirtyBit.Changed, store.GetQuoteDirtyBit(quote.QuotationID));
         }
     }
 }
