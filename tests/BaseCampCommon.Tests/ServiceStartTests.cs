@@ -51,6 +51,8 @@ namespace BaseCampCommon.Tests
                 }
             }
             typeof(ServiceBase).GetMethod("OnStop", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, null);
+            // a timer's run that had begun ends on its own; its folder must outlast it
+            Thread.Sleep(1000);
         }
 
         string RemoteLog()
