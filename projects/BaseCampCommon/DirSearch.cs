@@ -57,7 +57,7 @@ namespace BaseCampCommon
             {
                 string sExe = Path.Combine(Folder, CLIENT_EXE);
                 if (File.Exists(sExe) && File.Exists(Path.Combine(Folder, "FENMERO_App.ver")))
-                    m_oClientFiles.Add(sExe);
+                    m_oClientFiles.Add(sExe.Replace('/', '\\')); // MainService splits a found path at its backslashes
 
                 foreach (string sSubFolder in Directory.GetDirectories(Folder))
                 {
