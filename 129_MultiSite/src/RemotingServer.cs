@@ -75,7 +75,7 @@ namespace MultiSite {
         private void LoadConfigs() {
             if (m_sAppPath == null || m_sAppPath.Length == 0) {
                 m_sAppPath = typeof(RemotingServer).Assembly.Location;
-                m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf(@"\"));
+                m_sAppPath = Path.GetDirectoryName(m_sAppPath);
             }
 
             string sConfigFile = m_sAppPath + @"\RemotingServer.config";

@@ -39,7 +39,7 @@ namespace MultiSite
 			if (m_sAppPath == null || m_sAppPath.Length == 0)
 			{
 				m_sAppPath = typeof(SyncThreadQueue).Assembly.Location;
-				m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf(@"\"));
+				m_sAppPath = Path.GetDirectoryName(m_sAppPath);
 			}
 
 			string sSetupPath = m_sAppPath + @"\setup.config";

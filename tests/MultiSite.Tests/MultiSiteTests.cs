@@ -109,6 +109,47 @@ namespace MultiSite.Tests
         }
 
         [Fact]
+        public void Configuration_WithNoInstallPath_ReadsGlobalConfigBesideTheAssembly()
+        {
+            // The assembly's folder was cut at a backslash, which a Linux path lacks (it threw).
+            string folder = Path.GetDirectoryName(typeof(Configuration).Assembly.Location);
+            string file = Path.Combine(folder, "Global.config");
+            File.WriteAllText(file, "<config><ErrorLog/></config>");
+            try
+            {
+                Assert.Equal(folder + "\\error.log", new Configuration().ErrorFile);
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
+
+        [Fact]
+        public void SyncThreadQueue_StartsTheSetupsSites_WhichWorkTheirQueueOnTheirDatabase()
+        {
+            // The site's database is a listener here: the queue's worker must dial it.
+            var sql = new TcpListener(IPAddress.Loopback, 0);
+            sql.Start();
+            var site = Install("client", "RemotingClient.config",
+                "<config><a server=\"127.0.0.1\"/><a serverport=\"" + SoapService.FreePort() + "\"/><a bindto=\"127.0.0.1\"/>" +
+                "<a wtsconnectionstring=\"Data Source=127.0.0.1," + ((IPEndPoint)sql.LocalEndpoint).Port + ";Connect Timeout=2;User ID=u;Password=p\"/></config>");
+            var queue = new SyncThreadQueue(Install("sync", "setup.config",
+                "<setup><MultiSiteServers><Server type=\"client\" installpath=\"" + site + "\"/></MultiSiteServers>" +
+                "<ThrottleInterval value=\"10\"/></setup>"));
+
+            queue.Start();
+            var accepted = sql.AcceptTcpClientAsync();
+            bool dialed = accepted.Wait(10000);
+            queue.Stop();
+            if (dialed) accepted.Result.Close();
+            sql.Stop();
+            System.Runtime.Remoting.Channels.ChannelServices.UnregisterChannel(System.Runtime.Remoting.Channels.ChannelServices.GetChannel("tcp"));
+
+            Assert.True(dialed);
+        }
+
+        [Fact]
         public void SyncQueueArgs_SurviveTheirXmlSerialization()
         {
             var args = new AddToSyncQueueArgs(SyncType.SingleField, "site2", "site1", SyncDirection.Incoming);
