@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.IO;
 using System.Linq;
+using System.Windows.Forms;
 using TormeVex.Quotation;
 using Xunit;
 using ZALDETIA.Controls.RenderControl;
@@ -67,6 +68,39 @@ namespace TalsaVel.Tests
             finally
             {
                 Directory.Delete(folder, true);
+            }
+        }
+
+        [Fact]
+        public void CreateDXFFile_WritesTheLayersTheHostShowsIntoTheFileChosenInTheDialog()
+        {
+            string file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".dxf");
+            try
+            {
+                // The host's layer list, the glass hidden by the user.
+                var layers = new ArrayList { new LayerTag("Frame", true), new LayerTag("Glass", false), new LayerTag("Frame Dims", true) };
+                MessageBoxCloser.Answer(() => AlveVioRenderDXFFileCreator.CreateDXFFile(DrawnUnit(), layers, false), dialog =>
+                {
+                    // Mono's save dialog: the file name box is its empty plain combo box.
+                    var controls = new Stack<Control>(new[] { (Control)dialog });
+                    while (controls.Count > 0)
+                        foreach (Control c in controls.Pop().Controls)
+                        {
+                            controls.Push(c);
+                            if (c.GetType() == typeof(ComboBox) && c.Text == "") c.Text = file;
+                        }
+                    ((Button)dialog.AcceptButton).PerformClick();
+                    return dialog.DialogResult;
+                });
+
+                Assert.Contains("DIMENSION\n100\nAcDbEntity\n  8\nFrame_Dims\n", File.ReadAllText(file));
+                var read = ((PrimeContainer)new RenderDXF().RenderDXFDrawing(new StreamReader(file))[0]).oLayers.Cast<LayerContainer>().Select(l => l.sLayerName).ToList();
+                Assert.Contains("Frame", read);
+                Assert.DoesNotContain("Glass", read);
+            }
+            finally
+            {
+                File.Delete(file);
             }
         }
     }
