@@ -27,12 +27,30 @@ namespace ZALDETIA.User
             SecurityXML = oSecurity.DocumentElement.OuterXml;
         }
 
-        /// <summary>Sets one configurator setting of the user's configurator security (its value attribute).</summary>
+        /// <summary>
+        /// Sets one configurator name/value of the user's configurator security: the Value of the
+        /// ConfiguratorNameValue of that Name under ConfiguratorNameValues, as 132's PK testing and
+        /// 032's client form keep them; added where there is none.
+        /// </summary>
         public void UpdateUserSecurityForConfigurator(string name, string value)
         {
             XmlDocument oSecurity = LoadSecurity(ConfiguratorSecurityXML);
-            XmlElement oSetting = oSecurity.DocumentElement[name] ?? (XmlElement)oSecurity.DocumentElement.AppendChild(oSecurity.CreateElement(name));
-            oSetting.SetAttribute("value", value);
+            XmlElement oValues = oSecurity.DocumentElement["ConfiguratorNameValues"] ?? (XmlElement)oSecurity.DocumentElement.AppendChild(oSecurity.CreateElement("ConfiguratorNameValues"));
+            XmlElement oSetting = null;
+            foreach (XmlElement oNameValue in oValues.SelectNodes("ConfiguratorNameValue"))
+            {
+                if (oNameValue["Name"] != null && oNameValue["Name"].InnerText == name)
+                {
+                    oSetting = oNameValue;
+                    break;
+                }
+            }
+            if (oSetting == null)
+            {
+                oSetting = (XmlElement)oValues.AppendChild(oSecurity.CreateElement("ConfiguratorNameValue"));
+                oSetting.AppendChild(oSecurity.CreateElement("Name")).InnerText = name;
+            }
+            (oSetting["Value"] ?? oSetting.AppendChild(oSecurity.CreateElement("Value"))).InnerText = value;
             ConfiguratorSecurityXML = oSecurity.DocumentElement.OuterXml;
         }
 

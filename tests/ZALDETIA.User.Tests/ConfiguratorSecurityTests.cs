@@ -1,0 +1,30 @@
+using System.Xml;
+using Xunit;
+using ZALDETIA.User;
+
+namespace ZALDETIA.User.Tests
+{
+    public class ConfiguratorSecurityTests
+    {
+        /// <summary>
+        /// The quote header's configurator values (071's UpdateUserSecurityWithQuoteHeaderSettings) go into the
+        /// client's configurator security in the form the server keeps them (132, 032): an entry of that name is
+        /// updated, a new name added; they were written as elements of their own name, which nothing reads.
+        /// </summary>
+        [Fact]
+        public void AQuoteHeadersConfiguratorValueUpdatesTheClientsNameValueOfThatName()
+        {
+            clsUser user = new clsUser { ConfiguratorSecurityXML = "<ZALDETIASecurity><ConfiguratorNameValues><ConfiguratorNameValue><Name>ShowCost</Name><Value>0</Value></ConfiguratorNameValue></ConfiguratorNameValues></ZALDETIASecurity>" };
+
+            user.UpdateUserSecurityForConfigurator("ShowCost", "1");
+            user.UpdateUserSecurityForConfigurator("Region", "East");
+
+            XmlDocument doc = new XmlDocument();
+            doc.LoadXml(user.ConfiguratorSecurityXML);
+            XmlNodeList values = doc.SelectNodes("/ZALDETIASecurity/ConfiguratorNameValues/ConfiguratorNameValue");
+            Assert.Equal(2, values.Count);
+            Assert.Equal("ShowCost1", values[0]["Name"].InnerText + values[0]["Value"].InnerText);
+            Assert.Equal("RegionEast", values[1]["Name"].InnerText + values[1]["Value"].InnerText);
+        }
+    }
+}
