@@ -72,8 +72,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             // Hide the Document column
             foreach (DataGridViewColumn oCol in dgvSignedDocs.Columns)
             {
-                // Document holds the compressed bytes that the signed-doc handlers read, so it
-                // stays in the grid but hidden. Only the first match is hidden.
+                // Document holds the compressed bytes, which the signed-doc handlers read from the
+                // row's data (Mono's grid makes no column for bytes), so it stays hidden. Only the
+                // first match is hidden.
                 if (oCol.HeaderText == "Document")
                 {
                     oCol.Visible = false;
@@ -131,8 +132,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             if (dgvSignedDocs.SelectedRows.Count != 1)
                 return;
 
-            // A DBNull cell yields null through "as", so a row without a document does nothing.
-            byte[] data = dgvSignedDocs.SelectedRows[0].Cells["Document"].Value as byte[];
+            // A DBNull value yields null through "as", so a row without a document does nothing.
+            byte[] data = ((DataRowView)dgvSignedDocs.SelectedRows[0].DataBoundItem)["Document"] as byte[];
             // unzip and write the data to a file
             if (data != null)
             {
@@ -151,7 +152,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             if (dgvSignedDocs.SelectedRows.Count != 1)
                 return;
 
-            byte[] data = dgvSignedDocs.SelectedRows[0].Cells["Document"].Value as byte[];
+            byte[] data = ((DataRowView)dgvSignedDocs.SelectedRows[0].DataBoundItem)["Document"] as byte[];
             // unzip and write the data to a file
             if (data != null)
             {
