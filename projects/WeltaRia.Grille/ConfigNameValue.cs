@@ -7,7 +7,7 @@ namespace WeltaRia.Data
     public class ConfigNameValue
     {
 
-        /// <summary>The settings of the user's configurator security XML: each element's attributes Name and Value (or each attribute of the root).</summary>
+        /// <summary>The settings of the user's configurator security XML: each ConfiguratorNameValues/ConfiguratorNameValue's Name and Value (the form 132, 032 and 239 keep).</summary>
         public ConfigNameValue(string configuratorSecurityXML)
         {
             if (string.IsNullOrWhiteSpace(configuratorSecurityXML))
@@ -16,17 +16,10 @@ namespace WeltaRia.Data
             }
             System.Xml.XmlDocument doc = new System.Xml.XmlDocument();
             doc.LoadXml(configuratorSecurityXML);
-            foreach (System.Xml.XmlAttribute attribute in doc.DocumentElement.Attributes)
+            foreach (System.Xml.XmlNode node in doc.DocumentElement.SelectNodes("ConfiguratorNameValues/ConfiguratorNameValue[Name]"))
             {
-                Values[attribute.Name] = attribute.Value;
-            }
-            foreach (System.Xml.XmlNode node in doc.DocumentElement.ChildNodes)
-            {
-                System.Xml.XmlElement element = node as System.Xml.XmlElement;
-                if (element != null && element.HasAttribute("Name"))
-                {
-                    Values[element.GetAttribute("Name")] = element.GetAttribute("Value");
-                }
+                System.Xml.XmlNode value = node.SelectSingleNode("Value");
+                Values[node.SelectSingleNode("Name").InnerText] = value == null ? string.Empty : value.InnerText;
             }
         }
 

@@ -14,7 +14,7 @@ namespace ZALDETIA.UserManagement.Tests
         [Fact]
         public void UserHandedToAConfiguratorKeepsItsConfiguratorNameValues()
         {
-            clsUser user = new clsUser { UserID = Guid.NewGuid(), ConfiguratorSecurityXML = "<ZALDETIASecurity><Setting Name=\"ShowCost\" Value=\"1\" /></ZALDETIASecurity>" };
+            clsUser user = new clsUser { UserID = Guid.NewGuid(), ConfiguratorSecurityXML = "<ZALDETIASecurity><ConfiguratorNameValues><ConfiguratorNameValue><Name>ShowCost</Name><Value>1</Value></ConfiguratorNameValue></ConfiguratorNameValues></ZALDETIASecurity>" };
             clsUser copy = new clsUser();
 
             copy.LoadSerialization(user.GetSerialization());
