@@ -153,14 +153,15 @@ namespace WeltaRiaEditor
             }
 
             grid.AutoGenerateColumns = false;
+            nameColumn.DataPropertyName = "Name";
+            if (hasIdColumn)
+                idColumn.DataPropertyName = "ID";
             grid.DataSource = tables;
 
-            nameColumn.DataPropertyName = "Name";
             nameColumn.SortMode = DataGridViewColumnSortMode.Programmatic;
             nameColumn.HeaderCell.SortGlyphDirection = namePriorSortDir;
             if (hasIdColumn)
             {
-                idColumn.DataPropertyName = "ID";
                 idColumn.SortMode = DataGridViewColumnSortMode.Programmatic;
                 idColumn.HeaderCell.SortGlyphDirection = idPriorSortDir;
             }
