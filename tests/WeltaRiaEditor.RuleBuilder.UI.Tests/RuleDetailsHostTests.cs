@@ -120,7 +120,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
             }
         }
         [Fact]
-        public void ACustomFunctionAssignedAsAConditionIsSavedToTheRule()
+        public void ACustomFunctionAssignedAsAConditionIsSavedToTheRuleAndFollowsItsFunctionRenamedOrDeleted()
         {
             var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
             data.Answers["GetCustomFunctions"] = new[] { new KeyValuePair<string, int>("Max width", 7) };
@@ -137,6 +137,18 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 var saveErrors = new RuleDetailSaveErrorManager();
                 host.SaveDetailsToRule(rule, ref saveErrors);
                 Assert.Equal(7, rule.ConditionInformation.CustomConditionFunctionID);
+
+                // The details form reloads the functions when their editor closes: function 7 renamed
+                // shows and saves its new name; deleted, its condition goes.
+                var grid = (TenTec.Windows.iGridLib.iGrid)form.Controls.Find("iGridConditions", true).Single();
+                data.Answers["GetCustomFunctionName"] = "Widest";
+                host.ReloadCustomFunctions();
+                Assert.Equal("Widest return value", grid.Rows.Cast<TenTec.Windows.iGridLib.iGRow>().Single(r => r.Type == TenTec.Windows.iGridLib.iGRowType.Data).Cells["Field"].Value);
+                host.SaveDetailsToRule(rule, ref saveErrors);
+                Assert.Equal("Widest", rule.ConditionInformation.CustomConditionFunction.Name);
+                data.Answers["GetCustomFunctionName"] = null;
+                host.ReloadCustomFunctions();
+                Assert.Equal("PlaceHolderRow", grid.Rows.Cast<TenTec.Windows.iGridLib.iGRow>().Single(r => r.Type == TenTec.Windows.iGridLib.iGRowType.Data).Tag);
             }
         }
         [Fact]

@@ -609,13 +609,13 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                     // Ignore placeholders
                     if (gr.Type == iGRowType.Normal && gr.Tag.ToString() != "PlaceHolderRow")
                     {
-                        // The Tag is '^'-separated. Field 1 equal to 0 marks a custom function
+                        // The Tag is '^'-separated. Field 1 set to the CustomFunction column marks a custom function
                         // condition, field 2 holds the function ID and field 3 the name saved with
                         // the condition. A non-empty field 1 that is not a number makes
                         // Convert.ToInt32 throw.
                         string[] tagCellInfo = gr.Tag.ToString().Split("^".ToCharArray());
                         // Is this custom function 
-                        if (tagCellInfo[1] != "" && Convert.ToInt32(tagCellInfo[1]) == 0)
+                        if (tagCellInfo[1] != "" && Convert.ToInt32(tagCellInfo[1]) == Convert.ToInt32(RuleLookupColumnTypes.CustomFunction))
                         {
                             // Is this a custom function condition since this could be one of many user function types
                             int iFuncID = Convert.ToInt32(tagCellInfo[2]);
