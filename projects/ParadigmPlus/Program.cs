@@ -81,6 +81,9 @@ namespace WeltaRia.ClientApplication
             }
             if (oGroups.Count > 0)
                 oUser.SecurityXML = new XMLMerger(oGroups[0].SecurityXML, oUser.SecurityXML).MergeXML();
+            // The preferences saved in an earlier session (017's report options); a terminal-server
+            // login reads them again from the profile folder (020's TerminalServicesStartup).
+            oUser.ApplicationPreferences.Load();
 
             clsApplicationObject oAppObject = new clsApplicationObject { AppConfig = AppConfig, User = oUser, RemoteDataAccess = oRemoteDataAccess, NetworkIsAvailable = true };
             oAppObject.CreateLocalDataAccess(oUser.UserID);

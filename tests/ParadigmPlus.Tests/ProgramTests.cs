@@ -115,6 +115,27 @@ namespace ParadigmPlus.Tests
         }
 
         [Fact]
+        public void TheReportOptionsSavedInAnEarlierSessionAreTheSignedInUsers()
+        {
+            ZALDETIA.ApplicationPrefs.ApplicationPrefs.PreferencesDirectory = m_sData + Path.DirectorySeparatorChar;
+            try
+            {
+                Guid gReport = Guid.NewGuid();
+                var oEarlier = new ZALDETIA.ApplicationPrefs.ApplicationPrefs { SelectedReportSettings = new ZALDETIA.ApplicationPrefs.ReportSettingsList() };
+                oEarlier.SelectedReportSettings.SetReportSettings(gReport, "<Options Copies=\"2\" />");
+                oEarlier.Save();
+
+                LoginState eState;
+                clsApplicationObject oAppObject = Program.SignIn(new clsApplicationConfiguration(null), "demo", "s3cret", out eState);
+                Assert.Equal("<Options Copies=\"2\" />", oAppObject.User.ApplicationPreferences.SelectedReportSettings[gReport]);
+            }
+            finally
+            {
+                ZALDETIA.ApplicationPrefs.ApplicationPrefs.PreferencesDirectory = string.Empty;
+            }
+        }
+
+        [Fact]
         public void Form1ShowsAndAVendorSystemDrivesItOverTcp()
         {
             LoginState eState;
