@@ -160,6 +160,19 @@ namespace ZALDETIA.SchedulerNET.Tests
             Writes.Add("adjust item " + Location.ItemMasterID + " at " + Location.BranchID + " by " + AdjustBy + " " + AdjustType + " for " + ReasonName + " (" + ReasonID + ")" + (AdjustScrap ? " scrap" : ""));
         }
 
+        public Dictionary<int, List<ZALDETIA.InventoryManager.ItemContainer>> ContainerItems = new Dictionary<int, List<ZALDETIA.InventoryManager.ItemContainer>>();
+
+        public override List<ZALDETIA.InventoryManager.ItemContainer> GetAllItemsForContainer(int ContainerID) { return ContainerItems[ContainerID]; }
+
+        public override void SaveInventoryTransfer(ZALDETIA.InventoryManager.InventoryTransferData Transfer) { }
+
+        public override void SaveItemTransfer(int InventoryTransferID, ZALDETIA.InventoryManager.ItemTransferData Item) { }
+
+        public override void UpdateAddContainerToItems(ZALDETIA.InventoryManager.ItemContainer Item)
+        {
+            Writes.Add("container " + Item.ContainerID + " holds " + Item.QtyOnHand + " of item " + Item.ItemID);
+        }
+
         public List<ZALDETIA.InventoryManager.VendorSearchView> Vendors = new List<ZALDETIA.InventoryManager.VendorSearchView>();
 
         public override List<ZALDETIA.InventoryManager.VendorSearchView> SearchVendor(ZALDETIA.InventoryManager.VendorSearchData Search)

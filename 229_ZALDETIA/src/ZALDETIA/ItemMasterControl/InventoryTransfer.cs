@@ -723,8 +723,8 @@ namespace ZALDETIA.ItemMasterControl
                         && status == ZALDETIA.InventoryManager.InventoryTransferStatus.Received)
                         {
                             // Sent to Closed: the source was already reduced when sent, so only
-                            // the target is credited. This list still holds the source container's
-                            // items, not the target's.
+                            // the target is credited.
+                            oInventoryItemsnew = m_oDataAccess.GetAllItemsForContainer(inventoryTransferDataRecord.LocationTo);
                             bool isFound = false;
                             foreach (InventoryManager.ItemContainer icItem in oInventoryItemsnew)
                             {
