@@ -66,8 +66,8 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>
-        /// Returns list positions, which match enum values only when QuoteStatus or ScheduledStatus
-        /// values run 0, 1, 2 … in declaration order. With nothing selected the list is empty.
+        /// The values of the selected status names (a list position is no value once a status has
+        /// two names). With nothing selected the list is empty.
         /// </summary>
         public List<int> SelectedStatuses
         {
@@ -75,7 +75,7 @@ namespace ZALDETIA.SchedulerNET
             {
                 List<int> statusList = new List<int>();
                 foreach (int status in this.listStatus.SelectedIndices)
-                    statusList.Add(status);
+                    statusList.Add(Convert.ToInt32(Enum.Parse(m_eSearchType == SearchType.SalesOrder ? typeof(QuoteStatus) : typeof(ScheduledStatus), (string)this.listStatus.Items[status])));
 
                 return statusList;
             }
