@@ -102,6 +102,35 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void AMultipleAdjustmentRefusesToTakeMoreThanTheLotHoldsCountedInStockUnits()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("EnableAdvancedLotControl=\"true\"");
+            data.Reasons.Add(new VarianceType { VarianceTypeID = 12, VarianceName = "Found" });
+            InventoryItem item = new InventoryItem { Code = "HINGE" };
+            item.ItemLocations.Add(new ItemLocation { BranchID = 3 });
+            data.Items["HINGE"] = item;
+
+            using (FormMultipleAdjustment form = new FormMultipleAdjustment(data, null, new ItemLocation { BranchID = 3, Branch = "Main" }, QuantityAdjustType.OnHandQuantity, null))
+            {
+                form.Show();
+                Field<DataTable>(form, "m_oUnitsOfMeasure").Rows.Add(5, "Box", 12.0, "7");
+                Field<DataTable>(form, "m_oPurchaseLotLocations").Rows.Add(9, "3", "7", 30m, DateTime.Today, 30m, DBNull.Value, DBNull.Value);
+                ((DataTable)Find<DataGridView>(form, "dgvAdjustments").DataSource).Rows[0].ItemArray =
+                    new object[] { "HINGE", "Subtract", "Found", "3", 5, "30", 9, true, 7, DBNull.Value, DBNull.Value };
+
+                string refusal = MessageBoxCloser.Run(Find<Button>(form, "btnAccept").PerformClick);
+
+                Assert.Contains("below 0", refusal);
+                Assert.Empty(data.Writes);
+            }
+        }
+
+        private static T Field<T>(object owner, string name)
+        {
+            return (T)owner.GetType().GetField(name, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(owner);
+        }
+
+        [Fact]
         public void AJournalPageAlreadyLoadedIsReadFromTheCacheWithThePagesBeforeAndAfterIt()
         {
             DataSet cache = new DataSet();

@@ -670,11 +670,14 @@ namespace ZALDETIA.ItemMasterControl
                                     oRow["PurchaseLotID"].ToString() + "' AND BranchID = '" +
                                     this.m_oItemLocation.BranchID.ToString() + "'");
 
+                                // The lot holds stock units: the entered quantity is converted by its unit, as SaveNewQuantity does.
+                                DataRow[] unitRows = oRow["UnitID"] == DBNull.Value ? new DataRow[0] : this.m_oUnitsOfMeasure.Select("UnitID = " + oRow["UnitID"].ToString());
+                                decimal conversionFactor = unitRows.Length > 0 && unitRows[0]["ConversionFactor"] != DBNull.Value ? Convert.ToDecimal(unitRows[0]["ConversionFactor"]) : 1;
                                 if (stockQuantityRows.Length != 0)
                                 {
                                     if (stockQuantityRows[0]["StockQuantity"] != DBNull.Value)
                                         if (Convert.ToDecimal(stockQuantityRows[0]["StockQuantity"]) -
-                                            Convert.ToDecimal(oRow["Quantity"]) < 0)
+                                            Convert.ToDecimal(oRow["Quantity"]) * conversionFactor < 0)
                                         {
                                             IsValid = false;
                                             message.AppendLine("Decreasing the on hand quantity of part " +
