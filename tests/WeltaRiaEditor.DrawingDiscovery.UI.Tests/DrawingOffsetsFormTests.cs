@@ -67,6 +67,47 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI.Tests
         }
 
         [Fact]
+        public void AGroupAddedFromTheChosenTypeIsSavedAsANewGroupOfThatType()
+        {
+            var dataAccess = DataAccess();
+            DrawingOffsetsForm form = Open(dataAccess);
+            var listing = (DrawingOffsetGroupListingControl)form.Controls.Find("ctlDrawingOffsetGroupListing", true).Single();
+
+            List<string> asked = MessageBoxCloser.Answer(() => Tool(listing, "tsbAdd").PerformClick(), f => DialogResult.OK);
+            Tool(listing, "tsbSave").PerformClick();
+
+            Assert.Equal(new[] { "Select Drawing Group Type" }, asked);
+            var saved = (ADrawingOffsetGroup)dataAccess.Calls.Single(c => c.MethodName == "SaveDrawingOffsetGroup").Args[0];
+            // (Its name is not checked: once the list is reloaded, Mono's name box writes its next text into it.)
+            Assert.Equal("Double hung", saved.GroupType.Name);
+            Assert.Equal(ADrawingOffsetGroup.UNSET_ID, saved.ID);
+            Assert.Equal((int)ChangeControlActions.Create, dataAccess.Calls.Single(c => c.MethodName == "SaveChangeControlChange").Args[0]);
+            form.Close();
+        }
+
+        [Fact]
+        public void AGroupsSaveAndRemovalAreLoggedAsTheChangeControlNamesThem()
+        {
+            var group = new DrawingOffsetGroup { Name = "Casement offsets", ID = 4, GroupType = new DrawingOffsetGroupType { Name = "Double Hung" } };
+            var dataAccess = DataAccess(group);
+            DrawingOffsetsForm form = Open(dataAccess);
+            var listing = (DrawingOffsetGroupListingControl)form.Controls.Find("ctlDrawingOffsetGroupListing", true).Single();
+            typeof(DrawingOffsetGroupListingControl).GetProperty("CurrentOffsetGroup").SetValue(listing, group);
+
+            Tool(listing, "tsbSave").PerformClick();
+            typeof(DrawingOffsetGroupListingControl).GetProperty("CurrentOffsetGroup").SetValue(listing, group);
+            MessageBoxCloser.Answer(() => Tool(listing, "tsbDelete").PerformClick(), f => DialogResult.Yes);
+
+            Assert.Equal(4, dataAccess.Calls.Single(c => c.MethodName == "DeleteDrawingOffsetGroup").Args[0]);
+            // The form named another version's actions (Modify, Remove), which the change control logs with no details.
+            var logged = dataAccess.Calls.Where(c => c.MethodName == "SaveChangeControlChange").Select(c => Tuple.Create((int)c.Args[0], (string)c.Args[5]));
+            Assert.Equal(new[] {
+                Tuple.Create((int)ChangeControlActions.Alter, "Successfully changed the offset group"),
+                Tuple.Create((int)ChangeControlActions.Delete, "Successfully deleted drawing offset group") }, logged);
+            form.Close();
+        }
+
+        [Fact]
         public void AReadOnlyFormHidesTheEditingToolsAndNamesTheTypesInItsOwnTexts()
         {
             DrawingOffsetsForm form = Open(DataAccess(), readOnly: true);

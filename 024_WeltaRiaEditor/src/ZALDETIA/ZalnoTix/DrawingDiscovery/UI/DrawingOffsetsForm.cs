@@ -184,11 +184,11 @@ namespace ZALDETIA.ZalnoTix.DrawingDiscovery.UI
         /// <param name="e">The event arguments.</param>
         void ctlDrawingOffsetGroupListing_SaveGroupRequested(object sender, EventArgs e)
         {
-            // The ID is read before saving so the Create or Modify choice reflects the state
+            // The ID is read before saving so the Create or Alter choice reflects the state
             // before the save. An ID of -1 marks a group not yet stored.
             int dropspecID = ((ADrawingOffsetGroup)ctlDrawingOffsetGroupListing.CurrentOffsetGroup).ID;
             _dataAccess.SaveDrawingOffsetGroup((ADrawingOffsetGroup)ctlDrawingOffsetGroupListing.CurrentOffsetGroup);
-            ChangeControlActions opType = (dropspecID == -1 ? ChangeControlActions.Create : ChangeControlActions.Modify);
+            ChangeControlActions opType = (dropspecID == -1 ? ChangeControlActions.Create : ChangeControlActions.Alter);
             // The change is recorded only after the save returns. If the save throws, nothing is
             // recorded.
             m_oChangeControl.SaveDrawingOffsetChange(ctlDrawingOffsetGroupListing.CurrentOffsetGroup, opType);
@@ -207,7 +207,7 @@ namespace ZALDETIA.ZalnoTix.DrawingDiscovery.UI
                 //delete the offset group
                 _dataAccess.DeleteDrawingOffsetGroup(((ADrawingOffsetGroup)ctlDrawingOffsetGroupListing.CurrentOffsetGroup).ID);
                 //notify the global change control
-                m_oChangeControl.SaveDrawingOffsetChange(ctlDrawingOffsetGroupListing.CurrentOffsetGroup, ChangeControlActions.Remove);
+                m_oChangeControl.SaveDrawingOffsetChange(ctlDrawingOffsetGroupListing.CurrentOffsetGroup, ChangeControlActions.Delete);
             }
         }
         /// <summary>
