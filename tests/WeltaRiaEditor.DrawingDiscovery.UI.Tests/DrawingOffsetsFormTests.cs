@@ -108,6 +108,28 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI.Tests
         }
 
         [Fact]
+        public void TheCurrentGroupsOffsetsAreListedUnderTheirCategoriesInTheModelsOrder()
+        {
+            var groupType = new DrawingOffsetGroupType { Name = "Double Hung" };
+            var prefit = new DrawingOffsetType { ID = 1, BackendName = "Prefit", DisplayName = "Prefit", Catagory = DrawingOffsetTypeCatagories.Prefit };
+            var glass = new DrawingOffsetType { ID = 2, BackendName = "Glass Top", DisplayName = "Glass top", Catagory = DrawingOffsetTypeCatagories.GlassOffset };
+            var daylight = new DrawingOffsetType { ID = 3, BackendName = "DLO Top", DisplayName = "DLO top", Catagory = DrawingOffsetTypeCatagories.DLOOffset };
+            foreach (var type in new[] { prefit, glass, daylight })
+                groupType.DrawingOffsetTypes.Add(type);
+            DrawingOffsetGroup group = DrawingOffsetGroup.GenerateNewOffsetGroup(groupType);
+            group.ID = 4;
+            DrawingOffsetsForm form = Open(DataAccess(group));
+            var listing = (DrawingOffsetGroupListingControl)form.Controls.Find("ctlDrawingOffsetGroupListing", true).Single();
+            typeof(DrawingOffsetGroupListingControl).GetProperty("CurrentOffsetGroup").SetValue(listing, group);
+
+            var offsets = listing.Controls.Find("pnlOffsets", true).Single().Controls.Cast<DrawingOffsetListingControl>();
+            // The group control titled 273's glass and daylight opening categories by another version's names (Glass, DLO).
+            Assert.Equal(new[] { "Glass offsets", "Daylight opening offsets", "Prefit offsets" }, offsets.Select(o => o.ListingHeader));
+            Assert.Equal(new[] { glass, daylight, prefit }, offsets.Select(o => Assert.Single(o.DataContext).OffsetType));
+            form.Close();
+        }
+
+        [Fact]
         public void AReadOnlyFormHidesTheEditingToolsAndNamesTheTypesInItsOwnTexts()
         {
             DrawingOffsetsForm form = Open(DataAccess(), readOnly: true);

@@ -170,10 +170,10 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
                     // Label the UI from the catagory name
                     switch (item.Key)
                     {
-                        case DrawingOffsetTypeCatagories.Glass:
+                        case DrawingOffsetTypeCatagories.GlassOffset:
                             control.ListingHeader = Strings.GlassOffsets;
                             break;
-                        case DrawingOffsetTypeCatagories.DLO:
+                        case DrawingOffsetTypeCatagories.DLOOffset:
                             control.ListingHeader = Strings.DaylightOpeningOffsets;
                             break;
                         case DrawingOffsetTypeCatagories.Detail:
