@@ -130,6 +130,30 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI.Tests
         }
 
         [Fact]
+        public void AGroupIsNotSavedWhileACaseRepeatsAnotherOfItsOwnOrOneAnotherGroupHolds()
+        {
+            var group = new DrawingOffsetGroup { Name = "Casement offsets", ID = 4, GroupType = new DrawingOffsetGroupType { Name = "Double Hung" } };
+            group.DrawingOffsetCases.Add(new DrawingOffsetCase { SeriesID = 100 });
+            group.DrawingOffsetCases.Add(new DrawingOffsetCase { SeriesID = 100 });
+            var dataAccess = DataAccess(group, new DrawingOffsetGroup { Name = "Slider offsets", ID = 7, GroupType = group.GroupType });
+            dataAccess.Answers["GetAssignedDrawingOffsetCases"] = new[] { new DrawingOffsetCase { SeriesID = 100 } };
+            DrawingOffsetsForm form = Open(dataAccess);
+            var listing = (DrawingOffsetGroupListingControl)form.Controls.Find("ctlDrawingOffsetGroupListing", true).Single();
+            typeof(DrawingOffsetGroupListingControl).GetProperty("CurrentOffsetGroup").SetValue(listing, group);
+
+            Assert.Equal(new[] { "Offset group cannot be saved as duplicate found" },
+                MessageBoxCloser.Answer(() => Tool(listing, "tsbSave").PerformClick(), f => DialogResult.OK));
+            group.DrawingOffsetCases.RemoveAt(1);
+            Assert.Equal(new[] { "Offset group case 1 cannot be saved as it exists already in Slider offsets." },
+                MessageBoxCloser.Answer(() => Tool(listing, "tsbSave").PerformClick(), f => DialogResult.OK));
+
+            Assert.DoesNotContain(dataAccess.Calls, c => c.MethodName == "SaveDrawingOffsetGroup");
+            Assert.Equal(7, Assert.Single(dataAccess.Calls, c => c.MethodName == "GetAssignedDrawingOffsetCases").Args[0]);
+            // The group's unsaved change is asked about on closing.
+            MessageBoxCloser.Answer(() => form.Close(), f => DialogResult.No);
+        }
+
+        [Fact]
         public void AReadOnlyFormHidesTheEditingToolsAndNamesTheTypesInItsOwnTexts()
         {
             DrawingOffsetsForm form = Open(DataAccess(), readOnly: true);
