@@ -245,9 +245,9 @@ namespace VelveRel
         {
                 Process currProcess = Process.GetCurrentProcess();
                 WindowWrapper win = null;
-                // MainWindowHandle can be IntPtr.Zero when the process has no main window yet; the
-                // message box then has no real owner.
-                if (currProcess != null)
+                // MainWindowHandle is IntPtr.Zero when the process has no main window (always under
+                // Mono, whose message box refuses an owner with no window): the box then has no owner.
+                if (currProcess != null && currProcess.MainWindowHandle != IntPtr.Zero)
                 {
                     win = new WindowWrapper(currProcess.MainWindowHandle);
                 }
