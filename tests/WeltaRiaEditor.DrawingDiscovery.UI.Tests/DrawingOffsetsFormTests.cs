@@ -67,6 +67,93 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI.Tests
         }
 
         [Fact]
+        public void AGroupAddedFromTheChosenTypeIsSavedAsANewGroupOfThatType()
+        {
+            var dataAccess = DataAccess();
+            DrawingOffsetsForm form = Open(dataAccess);
+            var listing = (DrawingOffsetGroupListingControl)form.Controls.Find("ctlDrawingOffsetGroupListing", true).Single();
+
+            List<string> asked = MessageBoxCloser.Answer(() => Tool(listing, "tsbAdd").PerformClick(), f => DialogResult.OK);
+            Tool(listing, "tsbSave").PerformClick();
+
+            Assert.Equal(new[] { "Select Drawing Group Type" }, asked);
+            var saved = (ADrawingOffsetGroup)dataAccess.Calls.Single(c => c.MethodName == "SaveDrawingOffsetGroup").Args[0];
+            // (Its name is not checked: once the list is reloaded, Mono's name box writes its next text into it.)
+            Assert.Equal("Double hung", saved.GroupType.Name);
+            Assert.Equal(ADrawingOffsetGroup.UNSET_ID, saved.ID);
+            Assert.Equal((int)ChangeControlActions.Create, dataAccess.Calls.Single(c => c.MethodName == "SaveChangeControlChange").Args[0]);
+            form.Close();
+        }
+
+        [Fact]
+        public void AGroupsSaveAndRemovalAreLoggedAsTheChangeControlNamesThem()
+        {
+            var group = new DrawingOffsetGroup { Name = "Casement offsets", ID = 4, GroupType = new DrawingOffsetGroupType { Name = "Double Hung" } };
+            var dataAccess = DataAccess(group);
+            DrawingOffsetsForm form = Open(dataAccess);
+            var listing = (DrawingOffsetGroupListingControl)form.Controls.Find("ctlDrawingOffsetGroupListing", true).Single();
+            typeof(DrawingOffsetGroupListingControl).GetProperty("CurrentOffsetGroup").SetValue(listing, group);
+
+            Tool(listing, "tsbSave").PerformClick();
+            typeof(DrawingOffsetGroupListingControl).GetProperty("CurrentOffsetGroup").SetValue(listing, group);
+            MessageBoxCloser.Answer(() => Tool(listing, "tsbDelete").PerformClick(), f => DialogResult.Yes);
+
+            Assert.Equal(4, dataAccess.Calls.Single(c => c.MethodName == "DeleteDrawingOffsetGroup").Args[0]);
+            // The form named another version's actions (Modify, Remove), which the change control logs with no details.
+            var logged = dataAccess.Calls.Where(c => c.MethodName == "SaveChangeControlChange").Select(c => Tuple.Create((int)c.Args[0], (string)c.Args[5]));
+            Assert.Equal(new[] {
+                Tuple.Create((int)ChangeControlActions.Alter, "Successfully changed the offset group"),
+                Tuple.Create((int)ChangeControlActions.Delete, "Successfully deleted drawing offset group") }, logged);
+            form.Close();
+        }
+
+        [Fact]
+        public void TheCurrentGroupsOffsetsAreListedUnderTheirCategoriesInTheModelsOrder()
+        {
+            var groupType = new DrawingOffsetGroupType { Name = "Double Hung" };
+            var prefit = new DrawingOffsetType { ID = 1, BackendName = "Prefit", DisplayName = "Prefit", Catagory = DrawingOffsetTypeCatagories.Prefit };
+            var glass = new DrawingOffsetType { ID = 2, BackendName = "Glass Top", DisplayName = "Glass top", Catagory = DrawingOffsetTypeCatagories.GlassOffset };
+            var daylight = new DrawingOffsetType { ID = 3, BackendName = "DLO Top", DisplayName = "DLO top", Catagory = DrawingOffsetTypeCatagories.DLOOffset };
+            foreach (var type in new[] { prefit, glass, daylight })
+                groupType.DrawingOffsetTypes.Add(type);
+            DrawingOffsetGroup group = DrawingOffsetGroup.GenerateNewOffsetGroup(groupType);
+            group.ID = 4;
+            DrawingOffsetsForm form = Open(DataAccess(group));
+            var listing = (DrawingOffsetGroupListingControl)form.Controls.Find("ctlDrawingOffsetGroupListing", true).Single();
+            typeof(DrawingOffsetGroupListingControl).GetProperty("CurrentOffsetGroup").SetValue(listing, group);
+
+            var offsets = listing.Controls.Find("pnlOffsets", true).Single().Controls.Cast<DrawingOffsetListingControl>();
+            // The group control titled 273's glass and daylight opening categories by another version's names (Glass, DLO).
+            Assert.Equal(new[] { "Glass offsets", "Daylight opening offsets", "Prefit offsets" }, offsets.Select(o => o.ListingHeader));
+            Assert.Equal(new[] { glass, daylight, prefit }, offsets.Select(o => Assert.Single(o.DataContext).OffsetType));
+            form.Close();
+        }
+
+        [Fact]
+        public void AGroupIsNotSavedWhileACaseRepeatsAnotherOfItsOwnOrOneAnotherGroupHolds()
+        {
+            var group = new DrawingOffsetGroup { Name = "Casement offsets", ID = 4, GroupType = new DrawingOffsetGroupType { Name = "Double Hung" } };
+            group.DrawingOffsetCases.Add(new DrawingOffsetCase { SeriesID = 100 });
+            group.DrawingOffsetCases.Add(new DrawingOffsetCase { SeriesID = 100 });
+            var dataAccess = DataAccess(group, new DrawingOffsetGroup { Name = "Slider offsets", ID = 7, GroupType = group.GroupType });
+            dataAccess.Answers["GetAssignedDrawingOffsetCases"] = new[] { new DrawingOffsetCase { SeriesID = 100 } };
+            DrawingOffsetsForm form = Open(dataAccess);
+            var listing = (DrawingOffsetGroupListingControl)form.Controls.Find("ctlDrawingOffsetGroupListing", true).Single();
+            typeof(DrawingOffsetGroupListingControl).GetProperty("CurrentOffsetGroup").SetValue(listing, group);
+
+            Assert.Equal(new[] { "Offset group cannot be saved as duplicate found" },
+                MessageBoxCloser.Answer(() => Tool(listing, "tsbSave").PerformClick(), f => DialogResult.OK));
+            group.DrawingOffsetCases.RemoveAt(1);
+            Assert.Equal(new[] { "Offset group case 1 cannot be saved as it exists already in Slider offsets." },
+                MessageBoxCloser.Answer(() => Tool(listing, "tsbSave").PerformClick(), f => DialogResult.OK));
+
+            Assert.DoesNotContain(dataAccess.Calls, c => c.MethodName == "SaveDrawingOffsetGroup");
+            Assert.Equal(7, Assert.Single(dataAccess.Calls, c => c.MethodName == "GetAssignedDrawingOffsetCases").Args[0]);
+            // The group's unsaved change is asked about on closing.
+            MessageBoxCloser.Answer(() => form.Close(), f => DialogResult.No);
+        }
+
+        [Fact]
         public void AReadOnlyFormHidesTheEditingToolsAndNamesTheTypesInItsOwnTexts()
         {
             DrawingOffsetsForm form = Open(DataAccess(), readOnly: true);
