@@ -200,10 +200,10 @@ namespace CydeTro
         {
             Process proc = Process.GetCurrentProcess();
             WindowWrapper wrapper = null;
-            if (proc != null)
+            // MainWindowHandle is zero when the process has no main window (always under Mono,
+            // whose message box refuses an owner with no window): the box then has no owner.
+            if (proc != null && proc.MainWindowHandle != IntPtr.Zero)
             {
-                // MainWindowHandle can be zero when the process has no main window, and the
-                // wrapper is then still created with that handle.
                 wrapper = new WindowWrapper(proc.MainWindowHandle);
             }
             if (wrapper != null)

@@ -4102,8 +4102,9 @@ namespace CydeTro
         {
             System.Diagnostics.Process oCurrentProcess = System.Diagnostics.Process.GetCurrentProcess();
             WindowWrapper oWindowWrapper = null;
-            // Dialogs are parented to the host's main window so they stay on top of it.
-            if (oCurrentProcess != null) { oWindowWrapper = new WindowWrapper(oCurrentProcess.MainWindowHandle); }
+            // Dialogs are parented to the host's main window so they stay on top of it; with no
+            // main window (always under Mono, whose dialogs refuse an owner with none) they have no owner.
+            if (oCurrentProcess != null && oCurrentProcess.MainWindowHandle != IntPtr.Zero) { oWindowWrapper = new WindowWrapper(oCurrentProcess.MainWindowHandle); }
 
             if (oWindowWrapper != null)
                 return MessageBox.Show(oWindowWrapper, Message, Caption, Buttons, Icon, DefaultButton);

@@ -107,6 +107,16 @@ namespace CydeTro.Tests
         }
 
         [Fact]
+        public void ALineQuantityOver99IsRefusedWithItsMessage()
+        {
+            clsQuotation oQuote = Quote("Vivante");
+            bool bAllowed = true;
+            Assert.Equal("Line item quantity can be no larger than 99. Please copy the line for additional quanities.",
+                MessageBoxCloser.Run(() => bAllowed = m_oPoints.BeforeLIQuantityChange(oQuote, oQuote.LineItemMasters[0], m_oAppObject, 100)));
+            Assert.False(bAllowed);
+        }
+
+        [Fact]
         public void ACopyIsResetForMilenixAndLosesTheHeaderFieldsTheSettingsResetOnCopy()
         {
             const string sHeader = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><Configurable32 Name=\"Configurable32\" Value=\"03/02/2026 10:00:00\" /><Configurable25 Name=\"Configurable25\" Value=\"Rejected\" /></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>";
