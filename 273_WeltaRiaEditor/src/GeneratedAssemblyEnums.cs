@@ -162,10 +162,10 @@ namespace WeltaRiaEditor
         SkyWall,
         CommonFrame,
         CornerUnit,
-        // 278, 271, 239: members of another version
+        // 278, 271, 239: members of another version (024's list entry Standard; 278's unset rule condition)
         UNDEFINED = Standard,
-        NotSet = Standard,
-        None = Standard,
+        NotSet = (int)SimpleRule.PCONF_NULL,
+        None = NotSet,
     }
     
     public enum ProductFilterMessage {
@@ -1516,9 +1516,9 @@ namespace WeltaRiaEditor
         TipToTipLayer,
         Panel,
         Insert,
-        // 278, 271, 239: members of another version
-        None = NotSpecified,
-        NotSet = NotSpecified,
+        // 278, 271, 239: members of another version (278's unset rule condition)
+        None = (int)SimpleRule.SUTYPE_NULL,
+        NotSet = None,
     }
     
     public enum TQWinAssessmentTypes {

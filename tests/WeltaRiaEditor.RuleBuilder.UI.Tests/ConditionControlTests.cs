@@ -29,5 +29,23 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
             Assert.Equal(DialogResult.OK, form.DialogResult);
             Assert.Equal(48f, rule.ConditionInformation.WindowGroupWidth);
         }
+
+        [Fact]
+        public void AStoredRuleWithOneConditionOpensWithThatConditionAloneAndSavesIt()
+        {
+            // As the data access loads it: product configuration and sub-unit type left unset.
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.PriceModifier, GroupName = "Mulls", PriceModType = PriceModTypes.PerMull, ActionInformation = new PricingRuleAction(),
+                ConditionInformation = new SimpleRule { WindowLocation = StandardWindowLocations.LeftFlank } };
+            var form = new Forms.RuleDetailsForm(false, WeltaRiaEditor.Tests.EditorMemory.Editor());
+            form.Show();
+            form.SourceRuleDefinition = rule;
+            var grid = (iGrid)form.Controls.Find("iGridConditions", true).Single();
+
+            Assert.Equal(new object[] { "Window location" }, grid.Rows.Cast<iGRow>().Where(row => row.Type == iGRowType.Data).Select(row => row.Cells["Field"].Value));
+            Assert.Null(MessageBoxCloser.Run(() => ((Button)form.Controls.Find("btnSave", true).Single()).PerformClick()));
+            Assert.Equal(DialogResult.OK, form.DialogResult);
+            Assert.Equal(new object[] { StandardWindowLocations.LeftFlank, SimpleRule.PCONF_NULL, SimpleRule.SUTYPE_NULL },
+                new object[] { rule.ConditionInformation.WindowLocation, rule.ConditionInformation.ProductConfiguration, rule.ConditionInformation.SubUnitType });
+        }
     }
 }
