@@ -2166,7 +2166,7 @@ namespace WeltaRia.BusinessLogic
             {
                 // Answer caches are cleared only when the answer changed. Re-selecting the current
                 // answer keeps them.
-                UpdateTheWorld(sendWindowSetRefreshMessage, true, false, !alreadySelected, targetDimension, null, beforeUnitInfo);
+                UpdateTheWorld(resetGrilleTruncation, true, false, !alreadySelected, targetDimension, null, beforeUnitInfo);
             }
 
             // Unless only business logic time is measured, the end time is taken again so the

@@ -1,0 +1,94 @@
+using System;
+using System.Reflection;
+using System.Runtime.Remoting.Messaging;
+using System.Runtime.Remoting.Proxies;
+using TormeVex;
+using TormeVex.Quotation;
+using WeltaRia.Data;
+using WeltaRia.WebServicesCommon;
+using Xunit;
+
+namespace WeltaRia.BusinessLogic.Tests
+{
+    /// <summary>A configuration session (033) on a line of the quote, as the configurator (172) edits one.</summary>
+    public class ConfigurationSessionEditTests
+    {
+        private static readonly ParadigmPlusAppConfig AppConfig = new ParadigmPlusAppConfig(string.Empty, System.IO.Path.GetTempPath());
+        private static readonly VSALibrary Library = new VSALibrary();
+
+        /// <summary>The brand's data access: a new window group, a unit of wrap 1 for each window, its common; nothing else.</summary>
+        private class BrandDataAccess : RealProxy
+        {
+            public IAppDataAccess Self;
+
+            public BrandDataAccess() : base(typeof(IAppDataAccess))
+            {
+            }
+
+            public override IMessage Invoke(IMessage msg)
+            {
+                var call = (IMethodCallMessage)msg;
+                var type = ((MethodInfo)call.MethodBase).ReturnType;
+                object value = call.MethodName == "GetWindowGroupStandardObject" ? new WindowGroup { ParadigmPlusAppConfig = AppConfig, LibraryObject = Library, DataAccess = Self }
+                    : call.MethodName == "GetWindow" ? new Window { WrapID = 1, DataAccess = Self, ParadigmPlusAppConfig = AppConfig, Dimensions = new DimensionList() }
+                    : call.MethodName == "GetMullWindowGroup" ? new MullWindowGroups { ID = Guid.NewGuid(), CommonDLL = new VSACommon() }
+                    : call.MethodName == "get_ParadigmPlusAppConfig" ? AppConfig
+                    : type.IsValueType && type != typeof(void) ? Activator.CreateInstance(type)
+                    : typeof(System.Collections.IList).IsAssignableFrom(type) && type.GetConstructor(Type.EmptyTypes) != null ? Activator.CreateInstance(type) : null;
+                return new ReturnMessage(value, null, 0, call.LogicalCallContext, call);
+            }
+        }
+
+        private static ConfigurationSession EditLineOfOneWindow()
+        {
+            AWindowGroup configured = new WindowGroup { ParadigmPlusAppConfig = AppConfig, LibraryObject = Library };
+            var set = new Windowset { ParentWindowGroup = configured, ParadigmPlusAppConfig = AppConfig, LibraryObject = Library, Name = "Single", DisplayName = "Single", SeriesName = "S100" };
+            var window = new Window { ParentWindowset = set, ParadigmPlusAppConfig = AppConfig, LibraryObject = Library, Dimensions = new DimensionList() };
+            window.GridPositions.Add(new GridPosition(0, 0));
+            set.Windows.Add(window);
+            set.FillWindowsWrap();
+            configured.WindowSets.Add(set);
+            var line = new clsLineItemMaster(10) { UnitConfiguration = configured.GetSerialization(false, false, 1, new PKSerializationParams()) };
+            var proxy = new BrandDataAccess();
+            var dataAccess = (IAppDataAccess)proxy.GetTransparentProxy();
+            proxy.Self = dataAccess;
+            var configInfo = new ConfigurationSessionParameters(null, line, new ConfiguratorAppObject(System.IO.Path.GetTempPath(), AppConfig, null), new clsQuotation(),
+                false, false, dataAccess, new MultiBrandDataAccess(dataAccess), "Main", ManufacturerMeasurementTypes.English, 0.125f, false, false, null, false, 1,
+                false, false, false, false, null, null, null, null, null, null, null, false, null, false, null, null, null, false, null, null, false);
+            return new ConfigurationSession(configInfo, ConfigurationSessionContexts.EditLine);
+        }
+
+        [Fact]
+        public void AnEditedLineOpensOnItsUnitsInDECMode()
+        {
+            var session = EditLineOfOneWindow();
+
+            Assert.Equal(CurrentConfiguratorState.DEC, session.CurrentConfiguratorState);
+            Assert.Equal("Single", session.WindowSetName);
+            Assert.Single(session.WindowGroup.mullWindowGroups);
+        }
+
+        /// <summary>A chosen grille app answer lets the grille patterns be truncated anew (the session passed the window set refresh flag instead).</summary>
+        [Fact]
+        public void AChosenGrilleAppAnswerResetsTheGrilleTruncations()
+        {
+            var session = EditLineOfOneWindow();
+            var style = new Question { BackendName = "Style", DisplayName = "Style", QuestionType = QuestionTypes.Answer };
+            var colonial = new Answer { ID = Guid.NewGuid(), BackendName = "Colonial", DisplayName = "Colonial" };
+            var prairie = new Answer { ID = Guid.NewGuid(), BackendName = "Prairie", DisplayName = "Prairie" };
+            style.Answers.Add(colonial);
+            style.Answers.Add(prairie);
+            style.CurrentAnswer = colonial;
+            var unit = session.WindowGroup.WindowSets[0].Windows[0];
+            unit.Grilleapp = new clsGrilleApp();
+            unit.Grilleapp.Questions.Add(style);
+            unit.Grillepattern = new clsGrillePattern();
+            unit.Grillepattern.TruncationHistory.Add("head");
+
+            Assert.Null(session.ApplyMultichoiceAnswer(new QuestionInformation { Question = style, QuestionClass = QuestionClass.WindowQuestion }, new AnswerTag(prairie), false));
+
+            Assert.Same(prairie, style.CurrentAnswer);
+            Assert.Empty(unit.Grillepattern.TruncationHistory);
+        }
+    }
+}
