@@ -970,7 +970,7 @@ namespace WeltaRia.BusinessLogic
                                 string errorMessage;
                                 // Replayed quantities skip the visibility check, and the 999999
                                 // cap is not enforced here.
-                                TrySetQuantity(qty, false, out errorMessage, false);
+                                TrySetQuantity(qty, false, out errorMessage, true);
                             }
                             else
                             {

@@ -39,7 +39,7 @@ namespace WeltaRia.BusinessLogic.Tests
             }
         }
 
-        private static ConfigurationSession EditLineOfOneWindow()
+        private static ConfigurationSessionParameters EditParameters()
         {
             AWindowGroup configured = new WindowGroup { ParadigmPlusAppConfig = AppConfig, LibraryObject = Library };
             var set = new Windowset { ParentWindowGroup = configured, ParadigmPlusAppConfig = AppConfig, LibraryObject = Library, Name = "Single", DisplayName = "Single", SeriesName = "S100" };
@@ -52,10 +52,14 @@ namespace WeltaRia.BusinessLogic.Tests
             var proxy = new BrandDataAccess();
             var dataAccess = (IAppDataAccess)proxy.GetTransparentProxy();
             proxy.Self = dataAccess;
-            var configInfo = new ConfigurationSessionParameters(null, line, new ConfiguratorAppObject(System.IO.Path.GetTempPath(), AppConfig, null), new clsQuotation(),
+            return new ConfigurationSessionParameters(null, line, new ConfiguratorAppObject(System.IO.Path.GetTempPath(), AppConfig, null), new clsQuotation(),
                 false, false, dataAccess, new MultiBrandDataAccess(dataAccess), "Main", ManufacturerMeasurementTypes.English, 0.125f, false, false, null, false, 1,
                 false, false, false, false, null, null, null, null, null, null, null, false, null, false, null, null, null, false, null, null, false);
-            return new ConfigurationSession(configInfo, ConfigurationSessionContexts.EditLine);
+        }
+
+        private static ConfigurationSession EditLineOfOneWindow()
+        {
+            return new ConfigurationSession(EditParameters(), ConfigurationSessionContexts.EditLine);
         }
 
         [Fact]
@@ -89,6 +93,20 @@ namespace WeltaRia.BusinessLogic.Tests
 
             Assert.Same(prairie, style.CurrentAnswer);
             Assert.Empty(unit.Grillepattern.TruncationHistory);
+        }
+    
+
+        /// <summary>A restored session replays its steps; a quantity set past its hidden field (as build-more sets it) is set again (replay checked the field's visibility).</summary>
+        [Fact]
+        public void ARestoredSessionReplaysTheQuantitySet()
+        {
+            var session = EditLineOfOneWindow();
+            Assert.True(session.TrySetQuantity(3, true, out var error, true));
+
+            var restored = new ConfigurationSession(EditParameters(), session.CreateStateForRestore());
+
+            Assert.Equal(CurrentConfiguratorState.DEC, restored.CurrentConfiguratorState);
+            Assert.Equal(3, restored.WindowGroup.Quantity);
         }
     }
 }
