@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Reflection;
 using System.Runtime.Remoting.Messaging;
 using System.Runtime.Remoting.Proxies;
@@ -14,9 +15,22 @@ namespace WeltaRia.BusinessLogic.Tests
     public class ConfigurationSessionEditTests
     {
         private static readonly ParadigmPlusAppConfig AppConfig = new ParadigmPlusAppConfig(string.Empty, System.IO.Path.GetTempPath());
-        private static readonly VSALibrary Library = new VSALibrary();
+        private static readonly VSALibrary Library = new BrandLibrary();
 
-        /// <summary>The brand's data access: a new window group, a unit of wrap 1 for each window, its common; nothing else.</summary>
+        /// <summary>The brand's PK library, whose classes (the window drawing among them) do nothing.</summary>
+        private class BrandLibrary : VSALibrary
+        {
+            public override object RunPKLibraryClassFunction(int LibraryID, string ClassName, string FunctionName, params object[] Parameters)
+            {
+                return null;
+            }
+        }
+
+        private class Wrapping : AVSAWrapping
+        {
+        }
+
+        /// <summary>The brand's data access: a new window group, a unit of wrap 1 for each window, its common and wrapping; nothing else.</summary>
         private class BrandDataAccess : RealProxy
         {
             public IAppDataAccess Self;
@@ -30,8 +44,8 @@ namespace WeltaRia.BusinessLogic.Tests
                 var call = (IMethodCallMessage)msg;
                 var type = ((MethodInfo)call.MethodBase).ReturnType;
                 object value = call.MethodName == "GetWindowGroupStandardObject" ? new WindowGroup { ParadigmPlusAppConfig = AppConfig, LibraryObject = Library, DataAccess = Self }
-                    : call.MethodName == "GetWindow" ? new Window { WrapID = 1, DataAccess = Self, ParadigmPlusAppConfig = AppConfig, Dimensions = new DimensionList() }
-                    : call.MethodName == "GetMullWindowGroup" ? new MullWindowGroups { ID = Guid.NewGuid(), CommonDLL = new VSACommon() }
+                    : call.MethodName == "GetWindow" ? new Window { WrapID = 1, DataAccess = Self, ParadigmPlusAppConfig = AppConfig, LibraryObject = Library, Dimensions = new DimensionList() }
+                    : call.MethodName == "GetMullWindowGroup" ? new MullWindowGroups { ID = Guid.NewGuid(), CommonDLL = new VSACommon(), WrappingDLL = new Wrapping() }
                     : call.MethodName == "get_ParadigmPlusAppConfig" ? AppConfig
                     : type.IsValueType && type != typeof(void) ? Activator.CreateInstance(type)
                     : typeof(System.Collections.IList).IsAssignableFrom(type) && type.GetConstructor(Type.EmptyTypes) != null ? Activator.CreateInstance(type) : null;
@@ -53,8 +67,8 @@ namespace WeltaRia.BusinessLogic.Tests
             var dataAccess = (IAppDataAccess)proxy.GetTransparentProxy();
             proxy.Self = dataAccess;
             return new ConfigurationSessionParameters(null, line, new ConfiguratorAppObject(System.IO.Path.GetTempPath(), AppConfig, null), new clsQuotation(),
-                false, false, dataAccess, new MultiBrandDataAccess(dataAccess), "Main", ManufacturerMeasurementTypes.English, 0.125f, false, false, null, false, 1,
-                false, false, false, false, null, null, null, null, null, null, null, false, null, false, null, null, null, false, null, null, false);
+                false, false, dataAccess, new MultiBrandDataAccess(dataAccess), "Main", ManufacturerMeasurementTypes.English, 0.125f, false, false, new ConfiguratorVersionInfo(), false, 1,
+                false, false, false, false, null, null, null, null, null, null, new TormeVex.PerformanceData.ConfigurationSessionPerformanceInfo(), false, null, false, null, null, null, false, null, null, false);
         }
 
         private static ConfigurationSession EditLineOfOneWindow()
@@ -107,6 +121,29 @@ namespace WeltaRia.BusinessLogic.Tests
 
             Assert.Equal(CurrentConfiguratorState.DEC, restored.CurrentConfiguratorState);
             Assert.Equal(3, restored.WindowGroup.Quantity);
+        }
+    
+
+        /// <summary>The quantity takes whole positive numbers (below a million when capped), and the finished line hands it back.</summary>
+        [Fact]
+        public void AnEditedLineFinishesWithTheWholeQuantitySet()
+        {
+            var session = EditLineOfOneWindow();
+            foreach (var refused in new[] { 0f, -1f, 2.5f, float.NaN, 1000000f })
+            {
+                Assert.False(session.TrySetQuantity(refused, true, out var error, true));
+                Assert.NotNull(error);
+            }
+            Assert.False(session.TrySetQuantity(2, true, out _, false));
+            Assert.True(session.TrySetQuantity(2, true, out _, true));
+
+            Assert.Null(session.FinishLine(FinishTypes.FinishAndExit));
+
+            var line = Assert.Single(session.Parameters.OutputLineItemMasters.Cast<clsLineItemMaster>());
+            Assert.Equal(10, line.Number);
+            Assert.Equal(2, line.Quantity);
+            Assert.Equal(ConfiguratorReturnCode.Finished, session.Parameters.ReturnCode);
+            Assert.True(session.HasEnded);
         }
     }
 }
