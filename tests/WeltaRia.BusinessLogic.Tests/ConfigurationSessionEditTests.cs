@@ -145,5 +145,28 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Equal(ConfiguratorReturnCode.Finished, session.Parameters.ReturnCode);
             Assert.True(session.HasEnded);
         }
+    
+
+        /// <summary>Build more (172's NewQuickProject): the unchanged edited line is finished, then a copy of it for each line asked for, with its quantity and room.</summary>
+        [Fact]
+        public void BuildMoreMakesACopyOfTheEditedLineForEachLineAskedFor()
+        {
+            var session = EditLineOfOneWindow();
+            var lines = new System.Collections.Generic.List<BuildMoreLine>
+            {
+                new BuildMoreLine { Quantity = 2, RoomComment = "Kitchen", QuestionAnswers = new System.Collections.Generic.List<BuildMoreQuestionAnswer>() },
+                new BuildMoreLine { Quantity = 3, RoomComment = "Den", QuestionAnswers = new System.Collections.Generic.List<BuildMoreQuestionAnswer>() },
+            };
+
+            Assert.Null(session.CreateLinesForBuildMore(lines));
+
+            var output = session.Parameters.OutputLineItemMasters.Cast<clsLineItemMaster>().ToList();
+            Assert.Equal(3, output.Count);
+            Assert.Equal(10, output[0].Number);
+            Assert.Equal(new[] { 2f, 3f }, output.Skip(1).Select(l => (float)l.Quantity));
+            Assert.Equal(new[] { "Kitchen", "Den" }, output.Skip(1).Select(l => l.Room));
+            Assert.All(output.Skip(1), l => Assert.Equal(InitialConfigurationMethods.BuildMore, l.InitialConfigurationMethod));
+            Assert.True(session.HasEnded);
+        }
     }
 }
