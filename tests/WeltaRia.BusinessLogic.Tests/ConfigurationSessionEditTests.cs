@@ -168,5 +168,19 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.All(output.Skip(1), l => Assert.Equal(InitialConfigurationMethods.BuildMore, l.InitialConfigurationMethod));
             Assert.True(session.HasEnded);
         }
+    
+
+        /// <summary>The finish check (172's NewQuickProject asks it): a line passes until a limitation above a data message stands on it.</summary>
+        [Fact]
+        public void AHardLimitationStopsTheLineFromFinishing()
+        {
+            var session = EditLineOfOneWindow();
+            Assert.Null(session.PassesFinishValidationChecks(FinishTypes.FinishAndExit));
+
+            session.WindowGroup.WindowSets[0].Windows[0].LimitationErrors.Add(new Limitations { LimitationLevel = LimitationLevels.Hard, Message = "Too wide" });
+            Assert.True(session.TrySetQuantity(2, true, out _, true));
+
+            Assert.Equal(Resources.Strings.MustResolveHardLimitationsMessage, session.PassesFinishValidationChecks(FinishTypes.FinishAndExit));
+        }
     }
 }
