@@ -45,6 +45,29 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Null(hidden.CurrentAnswer);
         }
 
+        /// <summary>As the configurator's own answering of what is unanswered: the default answer first, never a blank one (the first shown answer was taken).</summary>
+        [Fact]
+        public void AnswerUnansweredQuestions_GivesTheDefaultAnswerAndNoBlankOne()
+        {
+            var color = QuestionOf("Color", " ", "White", "Tan");
+            color.DefaultAnswer = "Tan";
+            var hardware = QuestionOf("Hardware", " ", "Brass");
+            var options = new QuestionGroup { BackendName = "Options" };
+            options.Questions.Add(color);
+            options.Questions.Add(hardware);
+            var window = new Window();
+            window.QuestionGroups.Add(options);
+            var set = new Windowset();
+            set.Windows.Add(window);
+            var group = new WindowGroup();
+            group.WindowSets.Add(set);
+
+            BusinessLogicQandA.AnswerUnansweredQuestions(group, null, null, null);
+
+            Assert.Equal("Tan", color.CurrentAnswer.BackendName);
+            Assert.Equal("Brass", hardware.CurrentAnswer.BackendName);
+        }
+
         [Fact]
         public void WindowsetPropChanged_AnswersTheDimensionWithTheNumberTyped_UnlessOnlyDisplayed()
         {

@@ -29,8 +29,8 @@ namespace WeltaRia.BusinessLogic
         }
 
         /// <summary>
-        /// Answers each shown, unanswered question of the group's windows with its first shown
-        /// answer, as a default.
+        /// Answers each shown, unanswered question of the group's windows with its default answer,
+        /// else its first shown answer that is not blank (as the configurator answers what is unanswered).
         /// </summary>
         public static void AnswerUnansweredQuestions(AWindowGroup windowGroup, NumericDisplayParameters numericDisplayParameters, MultiBrandDataAccess dataAccess, ConfiguratorAppObject configAppObject)
         {
@@ -42,10 +42,11 @@ namespace WeltaRia.BusinessLogic
                     {
                         foreach (Question question in group.Questions.ToList())
                         {
-                            List<Answer> answers = question.GetVisibleAnswers();
+                            List<Answer> answers = question.GetVisibleAnswers().FindAll(a => !a.IsBlankAnswer());
                             if (question.Visible && question.CurrentAnswer == null && string.IsNullOrEmpty(question.CurrentStringValue) && answers.Count > 0)
                             {
-                                window.TrackQuestionChange(question, answers[0].BackendName, AnsweredBy.Default);
+                                Answer answer = answers.Find(a => a.IsDefaultAnswer(question.DefaultAnswer, question.QuestionType)) ?? answers[0];
+                                window.TrackQuestionChange(question, answer.BackendName, AnsweredBy.Default);
                             }
                         }
                     }
