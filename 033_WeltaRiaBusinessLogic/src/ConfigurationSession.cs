@@ -970,7 +970,7 @@ namespace WeltaRia.BusinessLogic
                                 string errorMessage;
                                 // Replayed quantities skip the visibility check, and the 999999
                                 // cap is not enforced here.
-                                TrySetQuantity(qty, false, out errorMessage, false);
+                                TrySetQuantity(qty, false, out errorMessage, true);
                             }
                             else
                             {
@@ -2166,7 +2166,7 @@ namespace WeltaRia.BusinessLogic
             {
                 // Answer caches are cleared only when the answer changed. Re-selecting the current
                 // answer keeps them.
-                UpdateTheWorld(sendWindowSetRefreshMessage, true, false, !alreadySelected, targetDimension, null, beforeUnitInfo);
+                UpdateTheWorld(resetGrilleTruncation, true, false, !alreadySelected, targetDimension, null, beforeUnitInfo);
             }
 
             // Unless only business logic time is measured, the end time is taken again so the

@@ -1,0 +1,186 @@
+using System;
+using System.Linq;
+using System.Reflection;
+using System.Runtime.Remoting.Messaging;
+using System.Runtime.Remoting.Proxies;
+using TormeVex;
+using TormeVex.Quotation;
+using WeltaRia.Data;
+using WeltaRia.WebServicesCommon;
+using Xunit;
+
+namespace WeltaRia.BusinessLogic.Tests
+{
+    /// <summary>A configuration session (033) on a line of the quote, as the configurator (172) edits one.</summary>
+    public class ConfigurationSessionEditTests
+    {
+        private static readonly ParadigmPlusAppConfig AppConfig = new ParadigmPlusAppConfig(string.Empty, System.IO.Path.GetTempPath());
+        private static readonly VSALibrary Library = new BrandLibrary();
+
+        /// <summary>The brand's PK library, whose classes (the window drawing among them) do nothing.</summary>
+        private class BrandLibrary : VSALibrary
+        {
+            public override object RunPKLibraryClassFunction(int LibraryID, string ClassName, string FunctionName, params object[] Parameters)
+            {
+                return null;
+            }
+        }
+
+        private class Wrapping : AVSAWrapping
+        {
+        }
+
+        /// <summary>The brand's data access: a new window group, a unit of wrap 1 for each window, its common and wrapping; nothing else.</summary>
+        private class BrandDataAccess : RealProxy
+        {
+            public IAppDataAccess Self;
+
+            public BrandDataAccess() : base(typeof(IAppDataAccess))
+            {
+            }
+
+            public override IMessage Invoke(IMessage msg)
+            {
+                var call = (IMethodCallMessage)msg;
+                var type = ((MethodInfo)call.MethodBase).ReturnType;
+                object value = call.MethodName == "GetWindowGroupStandardObject" ? new WindowGroup { ParadigmPlusAppConfig = AppConfig, LibraryObject = Library, DataAccess = Self }
+                    : call.MethodName == "GetWindow" ? new Window { WrapID = 1, DataAccess = Self, ParadigmPlusAppConfig = AppConfig, LibraryObject = Library, Dimensions = new DimensionList() }
+                    : call.MethodName == "GetMullWindowGroup" ? new MullWindowGroups { ID = Guid.NewGuid(), CommonDLL = new VSACommon(), WrappingDLL = new Wrapping() }
+                    : call.MethodName == "get_ParadigmPlusAppConfig" ? AppConfig
+                    : type.IsValueType && type != typeof(void) ? Activator.CreateInstance(type)
+                    : typeof(System.Collections.IList).IsAssignableFrom(type) && type.GetConstructor(Type.EmptyTypes) != null ? Activator.CreateInstance(type) : null;
+                return new ReturnMessage(value, null, 0, call.LogicalCallContext, call);
+            }
+        }
+
+        private static ConfigurationSessionParameters EditParameters()
+        {
+            AWindowGroup configured = new WindowGroup { ParadigmPlusAppConfig = AppConfig, LibraryObject = Library };
+            var set = new Windowset { ParentWindowGroup = configured, ParadigmPlusAppConfig = AppConfig, LibraryObject = Library, Name = "Single", DisplayName = "Single", SeriesName = "S100" };
+            var window = new Window { ParentWindowset = set, ParadigmPlusAppConfig = AppConfig, LibraryObject = Library, Dimensions = new DimensionList() };
+            window.GridPositions.Add(new GridPosition(0, 0));
+            set.Windows.Add(window);
+            set.FillWindowsWrap();
+            configured.WindowSets.Add(set);
+            var line = new clsLineItemMaster(10) { UnitConfiguration = configured.GetSerialization(false, false, 1, new PKSerializationParams()) };
+            var proxy = new BrandDataAccess();
+            var dataAccess = (IAppDataAccess)proxy.GetTransparentProxy();
+            proxy.Self = dataAccess;
+            return new ConfigurationSessionParameters(null, line, new ConfiguratorAppObject(System.IO.Path.GetTempPath(), AppConfig, null), new clsQuotation(),
+                false, false, dataAccess, new MultiBrandDataAccess(dataAccess), "Main", ManufacturerMeasurementTypes.English, 0.125f, false, false, new ConfiguratorVersionInfo(), false, 1,
+                false, false, false, false, null, null, null, null, null, null, new TormeVex.PerformanceData.ConfigurationSessionPerformanceInfo(), false, null, false, null, null, null, false, null, null, false);
+        }
+
+        private static ConfigurationSession EditLineOfOneWindow()
+        {
+            return new ConfigurationSession(EditParameters(), ConfigurationSessionContexts.EditLine);
+        }
+
+        [Fact]
+        public void AnEditedLineOpensOnItsUnitsInDECMode()
+        {
+            var session = EditLineOfOneWindow();
+
+            Assert.Equal(CurrentConfiguratorState.DEC, session.CurrentConfiguratorState);
+            Assert.Equal("Single", session.WindowSetName);
+            Assert.Single(session.WindowGroup.mullWindowGroups);
+        }
+
+        /// <summary>A chosen grille app answer lets the grille patterns be truncated anew (the session passed the window set refresh flag instead).</summary>
+        [Fact]
+        public void AChosenGrilleAppAnswerResetsTheGrilleTruncations()
+        {
+            var session = EditLineOfOneWindow();
+            var style = new Question { BackendName = "Style", DisplayName = "Style", QuestionType = QuestionTypes.Answer };
+            var colonial = new Answer { ID = Guid.NewGuid(), BackendName = "Colonial", DisplayName = "Colonial" };
+            var prairie = new Answer { ID = Guid.NewGuid(), BackendName = "Prairie", DisplayName = "Prairie" };
+            style.Answers.Add(colonial);
+            style.Answers.Add(prairie);
+            style.CurrentAnswer = colonial;
+            var unit = session.WindowGroup.WindowSets[0].Windows[0];
+            unit.Grilleapp = new clsGrilleApp();
+            unit.Grilleapp.Questions.Add(style);
+            unit.Grillepattern = new clsGrillePattern();
+            unit.Grillepattern.TruncationHistory.Add("head");
+
+            Assert.Null(session.ApplyMultichoiceAnswer(new QuestionInformation { Question = style, QuestionClass = QuestionClass.WindowQuestion }, new AnswerTag(prairie), false));
+
+            Assert.Same(prairie, style.CurrentAnswer);
+            Assert.Empty(unit.Grillepattern.TruncationHistory);
+        }
+    
+
+        /// <summary>A restored session replays its steps; a quantity set past its hidden field (as build-more sets it) is set again (replay checked the field's visibility).</summary>
+        [Fact]
+        public void ARestoredSessionReplaysTheQuantitySet()
+        {
+            var session = EditLineOfOneWindow();
+            Assert.True(session.TrySetQuantity(3, true, out var error, true));
+
+            var restored = new ConfigurationSession(EditParameters(), session.CreateStateForRestore());
+
+            Assert.Equal(CurrentConfiguratorState.DEC, restored.CurrentConfiguratorState);
+            Assert.Equal(3, restored.WindowGroup.Quantity);
+        }
+    
+
+        /// <summary>The quantity takes whole positive numbers (below a million when capped), and the finished line hands it back.</summary>
+        [Fact]
+        public void AnEditedLineFinishesWithTheWholeQuantitySet()
+        {
+            var session = EditLineOfOneWindow();
+            foreach (var refused in new[] { 0f, -1f, 2.5f, float.NaN, 1000000f })
+            {
+                Assert.False(session.TrySetQuantity(refused, true, out var error, true));
+                Assert.NotNull(error);
+            }
+            Assert.False(session.TrySetQuantity(2, true, out _, false));
+            Assert.True(session.TrySetQuantity(2, true, out _, true));
+
+            Assert.Null(session.FinishLine(FinishTypes.FinishAndExit));
+
+            var line = Assert.Single(session.Parameters.OutputLineItemMasters.Cast<clsLineItemMaster>());
+            Assert.Equal(10, line.Number);
+            Assert.Equal(2, line.Quantity);
+            Assert.Equal(ConfiguratorReturnCode.Finished, session.Parameters.ReturnCode);
+            Assert.True(session.HasEnded);
+        }
+    
+
+        /// <summary>Build more (172's NewQuickProject): the unchanged edited line is finished, then a copy of it for each line asked for, with its quantity and room.</summary>
+        [Fact]
+        public void BuildMoreMakesACopyOfTheEditedLineForEachLineAskedFor()
+        {
+            var session = EditLineOfOneWindow();
+            var lines = new System.Collections.Generic.List<BuildMoreLine>
+            {
+                new BuildMoreLine { Quantity = 2, RoomComment = "Kitchen", QuestionAnswers = new System.Collections.Generic.List<BuildMoreQuestionAnswer>() },
+                new BuildMoreLine { Quantity = 3, RoomComment = "Den", QuestionAnswers = new System.Collections.Generic.List<BuildMoreQuestionAnswer>() },
+            };
+
+            Assert.Null(session.CreateLinesForBuildMore(lines));
+
+            var output = session.Parameters.OutputLineItemMasters.Cast<clsLineItemMaster>().ToList();
+            Assert.Equal(3, output.Count);
+            Assert.Equal(10, output[0].Number);
+            Assert.Equal(new[] { 2f, 3f }, output.Skip(1).Select(l => (float)l.Quantity));
+            Assert.Equal(new[] { "Kitchen", "Den" }, output.Skip(1).Select(l => l.Room));
+            Assert.All(output.Skip(1), l => Assert.Equal(InitialConfigurationMethods.BuildMore, l.InitialConfigurationMethod));
+            Assert.True(session.HasEnded);
+        }
+    
+
+        /// <summary>The finish check (172's NewQuickProject asks it): a line passes until a limitation above a data message stands on it.</summary>
+        [Fact]
+        public void AHardLimitationStopsTheLineFromFinishing()
+        {
+            var session = EditLineOfOneWindow();
+            Assert.Null(session.PassesFinishValidationChecks(FinishTypes.FinishAndExit));
+
+            session.WindowGroup.WindowSets[0].Windows[0].LimitationErrors.Add(new Limitations { LimitationLevel = LimitationLevels.Hard, Message = "Too wide" });
+            Assert.True(session.TrySetQuantity(2, true, out _, true));
+
+            Assert.Equal(Resources.Strings.MustResolveHardLimitationsMessage, session.PassesFinishValidationChecks(FinishTypes.FinishAndExit));
+        }
+    }
+}
