@@ -155,6 +155,44 @@ namespace ZALDETIA.AdministrativeUI.Tests
             Assert.Equal("Porte", server.SavedTranslations.Rows[0]["DisplayName"]);
         }
 
+        [Fact]
+        public void ExportedTranslationsAreWrittenToAFileAndImportedBackForEachLocale()
+        {
+            Server server = new Server();
+            clsApplicationObject app = App("<a TranslatorCulture=\"fr-FR\" /><b TranslatorCulture=\"de-DE\" />", server);
+            string file = Path.Combine(Path.GetTempPath(), "translations-" + Guid.NewGuid().ToString("N") + ".xml");
+            Func<Form, DialogResult> fill = dialog =>
+            {
+                if (!(dialog is FormTranslationsImportExport))
+                    return DialogResult.OK;
+                Find<TextBox>(dialog, "txtFile").Text = file;
+                dialog.BeginInvoke((Action)(() =>
+                {
+                    Find<Button>(dialog, "btnOK").PerformClick();
+                    if (dialog.Visible)
+                        dialog.DialogResult = DialogResult.Cancel;
+                }));
+                return DialogResult.None;
+            };
+            try
+            {
+                using (FormEditTranslations form = new FormEditTranslations(null, app))
+                {
+                    form.Show();
+                    int rows = 2 * Find<ComboBox>(form, "cboTable").Items.Count;
+                    Assert.Contains(rows + " translations exported.", MessageBoxCloser.Answer(() => Find<Button>(form, "btnExport").PerformClick(), fill));
+                    Assert.True(File.Exists(file));
+                    Assert.Contains(rows + " translations imported.", MessageBoxCloser.Answer(() => Find<Button>(form, "btnImport").PerformClick(), fill));
+                }
+                Assert.Equal("de-DE", server.SavedCulture.Name);
+                Assert.Equal(1, server.SavedTranslations.Rows.Count);
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
+
         private static Server CalendarServer(Guid north, Guid south, Guid weekdays, Guid weekends, Guid client, Guid shipTo)
         {
             Server server = new Server();

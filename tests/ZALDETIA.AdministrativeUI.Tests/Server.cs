@@ -39,7 +39,8 @@ namespace ZALDETIA.AdministrativeUI.Tests
             foreach (string column in TranslationColumns)
             {
                 table.Columns.Add("Default" + column);
-                table.Columns.Add(column);
+                if (!table.Columns.Contains(column))
+                    table.Columns.Add(column);
             }
             DataRow row = table.NewRow();
             foreach (string key in KeyColumns)
