@@ -58,10 +58,10 @@ namespace ZALDETIA.EDMLCore
 			//Get Current Location of the executing Assembly
 			string VersionCurrentLoc = Assembly.GetExecutingAssembly().Location;
 			// This is the folder of this library's file, not the process's working directory.
-			VersionCurrentLoc = VersionCurrentLoc.Substring(0, VersionCurrentLoc.LastIndexOf("\\"));
+			VersionCurrentLoc = Path.GetDirectoryName(VersionCurrentLoc);
 
 			//Create Version File Name
-			VersionLocalDrive = VersionCurrentLoc + "\\" + VersionFileName;
+			VersionLocalDrive = Path.Combine(VersionCurrentLoc, VersionFileName);
 
 			//Open and Read Version File
 			if (File.Exists(VersionLocalDrive))

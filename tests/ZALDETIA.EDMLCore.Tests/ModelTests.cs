@@ -89,6 +89,21 @@ namespace ZALDETIA.EDMLCore.Tests
         }
 
         [Fact]
+        public void TheApplicationVersionIsReadFromTheVersionFileBesideTheLibrary()
+        {
+            string file = Path.Combine(Path.GetDirectoryName(typeof(CoreRoutines).Assembly.Location), "FENMERO_App.ver");
+            File.WriteAllText(file, "5.1.2\n");
+            try
+            {
+                Assert.Equal("5.1.2", CoreRoutines.GetAppVersion());
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
+
+        [Fact]
         public void InvalidValuesAndBindingsAreReported()
         {
             string message = "";
