@@ -91,6 +91,16 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
         }
 
         [Fact]
+        public void CancelClosesTheImportDialogWithNoModels()
+        {
+            var form = new ImportForm();
+            form.Show();
+            Find<Button>(form, "btnCancel").PerformClick();
+            Assert.Equal(DialogResult.Cancel, form.DialogResult);
+            Assert.Null(form.ImportedModels);
+        }
+
+        [Fact]
         public void TurningAutoSortOffRaisesAutoSortChanged()
         {
             var control = new DXFImportControl();
