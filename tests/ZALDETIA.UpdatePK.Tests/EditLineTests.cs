@@ -1,0 +1,75 @@
+using System;
+using System.Data.Common;
+using System.IO;
+using System.Windows.Forms;
+using TormeVex;
+using TormeVex.Brands;
+using TormeVex.Quotation;
+using WeltaRia.ProgrammingPoints;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.LocalDataAccess;
+using ZALDETIA.User;
+
+namespace ZALDETIA.UpdatePK.Tests
+{
+    public class EditLineTests
+    {
+        // The customer's programming point that edits lines itself: no configurator is started.
+        private class EditsLinesItself : ProgrammingPoints
+        {
+            public override void InsteadOfLineItemEdit(InsteadOfLineItemEditParameter parameter)
+            {
+                parameter.InterceptedLineItemEdit = true;
+            }
+        }
+
+        [Fact]
+        public void WithProductGroupDates_AnEditAsksToUpdateThePKOnlyForALineItsPKFilteredOutOrPastItsDates()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "updatepk" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            try
+            {
+                File.WriteAllText(Path.Combine(folder, clsApplicationConfiguration.IPConfigFileName),
+                    "<config><settings ForceUpdatePKUponLIModification=\"true\" UseProductGroupDates=\"true\" /></config>");
+                clsDataAccess localData = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
+                Guid configuratorID = Guid.NewGuid();
+                using (DbConnection connection = localData.GetDBConnection())
+                using (DbCommand command = connection.CreateCommand())
+                {
+                    command.CommandText = "CREATE TABLE IF NOT EXISTS Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
+                        "CREATE TABLE IF NOT EXISTS Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
+                        $"INSERT INTO Configurators VALUES ('{configuratorID}', {(int)ConfiguratorTypes.WindowAndDoor}, 'PK', '', '');" +
+                        $"INSERT INTO Versions VALUES ('{Guid.NewGuid()}', '{configuratorID}', 5, 0, '');";
+                    command.ExecuteNonQuery();
+                }
+                clsApplicationObject appObject = new clsApplicationObject { User = new clsUser(), AppConfig = new clsApplicationConfiguration(folder), LocalDataAccess = localData };
+                EditItemShared editor = new EditItemShared(appObject, new EditsLinesItself(), null);
+                clsQuotation quote = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.Work };
+
+                // The questions the edit of a line on the latest PK asks.
+                Func<Action<clsLineItemMaster>, int> questions = change =>
+                {
+                    clsLineItemMaster line = new clsLineItemMaster(1) { Quantity = 1, ConfiguratorID = configuratorID, ProductKnowledgeVer = 5 };
+                    line.LineItems.Add(new clsLineItem { Quantity = 1, ConfiguratorType = ConfiguratorTypes.WindowAndDoor });
+                    change(line);
+                    quote.LineItemMasters.Clear();
+                    quote.LineItemMasters.Add(line);
+                    return MessageBoxCloser.Answer(() => editor.EditItem(quote, line, null, DateTime.Now, false, -1, false, false, false, false, out EditItemSharedResults results),
+                        box => DialogResult.Cancel).Count;
+                };
+
+                Assert.Equal(0, questions(line => { }));
+                Assert.Equal(1, questions(line => line.UseablePermission = UseablePermissions.e_ProductGroupFilterStartStop));
+                Assert.Equal(1, questions(line => line.LineItems[0].StopQuoteDate = DateTime.Today));
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+            }
+        }
+    }
+}
