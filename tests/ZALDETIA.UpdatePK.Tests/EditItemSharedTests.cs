@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Windows.Forms;
 using TormeVex;
 using TormeVex.Quotation;
 using WeltaRia.ProgrammingPoints;
@@ -22,11 +23,11 @@ namespace ZALDETIA.UpdatePK.Tests
         }
 
         // The client's configuration from BraberenIP.config, with these settings.
-        private EditItemShared Editor(string settings)
+        private EditItemShared Editor(string settings, string security = null)
         {
             Directory.CreateDirectory(m_sFolder);
             File.WriteAllText(Path.Combine(m_sFolder, clsApplicationConfiguration.IPConfigFileName), "<config><settings " + settings + " /></config>");
-            var appObject = new clsApplicationObject { User = new clsUser(), AppConfig = new clsApplicationConfiguration(m_sFolder) };
+            var appObject = new clsApplicationObject { User = new clsUser { SecurityXML = security }, AppConfig = new clsApplicationConfiguration(m_sFolder) };
             return new EditItemShared(appObject, new ProgrammingPoints(), null);
         }
 
@@ -106,6 +107,33 @@ namespace ZALDETIA.UpdatePK.Tests
             Assert.Equal(2, line.Quantity);
             Assert.Equal(2, locked.Quantity);
             Assert.False(zero.AnyChanges || lockedResults.AnyChanges);
+        }
+
+        [Fact]
+        public void ReducingALinePastItsLastRevisionDate_SuggestsAFeeOfItsPricesTimesTheQuantityTakenOff()
+        {
+            clsLineItemMaster line = Line(1, 5);
+            line.LineItems[0].CustomerPrice = 100;
+            line.LineItems[0].LastRevisionDate = DateTime.Today.AddDays(-1);
+            line.LineItems.Add(new clsLineItem { Quantity = 5, Multiplier = 1, CustomerPrice = 50 });
+            clsQuotation quote = Quote(line);
+            EditItemShared editor = Editor("PromptForCancelFeeIfPastLRD=\"true\"", "<ZALDETIASecurity><CanChangeOrderAfterLRD value=\"1\" /></ZALDETIASecurity>");
+            double suggested = 0;
+            EditItemSharedResults results = null;
+
+            MessageBoxCloser.Answer(() => editor.ChangeQuantityWithMaxCheck(quote, 3, line, null, false, -1, false, false, out results), dialog =>
+            {
+                if (!(dialog is ZALDETIA.QuoteManagement.CancelFee))
+                    return DialogResult.Yes;
+                suggested = ((ZALDETIA.QuoteManagement.CancelFee)dialog).Amount;
+                return DialogResult.OK;
+            });
+
+            Assert.Equal(300, suggested);
+            Assert.Equal(3, line.Quantity);
+            clsLineItem fee = quote.LineItemMasters.Single(master => master.LineItemMasterID == Assert.Single(results.AddedCancelFeeLines)).LineItems.Single();
+            Assert.Equal(ConfiguratorTypes.CancellationFee, fee.ConfiguratorType);
+            Assert.Equal(300, fee.CustomerPrice);
         }
 
         [Fact]
