@@ -137,6 +137,27 @@ namespace ZALDETIA.UpdatePK.Tests
         }
 
         [Fact]
+        public void APreferenceChangedInAnEdit_ReplacesTheQuotesOfTheSameBrandGroupAndName()
+        {
+            clsQuotation quote = Quote();
+            quote.ConfiguratorPreferences = new TormeVex.Preferences.clsPreferencesList
+            {
+                new TormeVex.Preferences.clsPreferences { BrandID = 4, GroupName = "Glass", Name = "Tint", AnswerName = "Clear" },
+                new TormeVex.Preferences.clsPreferences { BrandID = 4, GroupName = "Frame", Name = "Tint", AnswerName = "Oak" },
+                new TormeVex.Preferences.clsPreferences { BrandID = 5, GroupName = "Glass", Name = "Tint", AnswerName = "Clear" }
+            };
+
+            Editor("").UpdateQuotePreferences(quote, new TormeVex.Preferences.clsPreferencesList
+            {
+                new TormeVex.Preferences.clsPreferences { BrandID = 4, GroupName = "Glass", Name = "Tint", AnswerName = "Bronze" }
+            });
+
+            Assert.Equal(new[] { "4 Frame Oak", "5 Glass Clear", "4 Glass Bronze" },
+                quote.ConfiguratorPreferences.Select(p => p.BrandID + " " + p.GroupName + " " + p.AnswerName));
+            Assert.Contains("Bronze", quote.ConfiguratorPreferencesXML);
+        }
+
+        [Fact]
         public void NewLines_AreAddedOnceAtTheEndAndNumbered()
         {
             clsLineItemMaster existing = Line(1, 1);
