@@ -77,6 +77,12 @@ namespace ParadigmPlus.Tests
                 .Invoke(oTree, new object[] { new NodeLabelEditEventArgs(oTree.Nodes["Lake house"], "Barn") });
             Assert.Equal("Barn", Tabs.CurrentQuote.ProjectName);
             Assert.Equal("Barn - Windows (opened)", Tabs.SelectedTab.Text);
+
+            // A read-only quote keeps its project for a user who may not modify read-only quotes.
+            Tabs.CurrentQuote.ReadOnly = true;
+            typeof(TreeView).GetMethod("OnAfterLabelEdit", BindingFlags.NonPublic | BindingFlags.Instance)
+                .Invoke(oTree, new object[] { new NodeLabelEditEventArgs(oTree.Nodes["Barn"], "Cabin") });
+            Assert.Equal("Barn", Tabs.CurrentQuote.ProjectName);
         }
 
         [Fact]
