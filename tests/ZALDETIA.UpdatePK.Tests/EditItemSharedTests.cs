@@ -158,6 +158,21 @@ namespace ZALDETIA.UpdatePK.Tests
         }
 
         [Fact]
+        public void ANewLine_IsRefusedOnceTheQuoteHoldsItsMaximumOfLines_UnlessTheUserMayOverrideIt()
+        {
+            clsQuotation quote = Quote(Line(1, 1), Line(2, 1));
+            const string maximum = "MaximumLineItemMastersPerQuote=\"2\"";
+
+            bool refused = true;
+            string message = MessageBoxCloser.Run(() => refused = !Editor(maximum).BeforeNewLineAttempt(quote, false, -1));
+            Assert.True(refused);
+            Assert.NotNull(message);
+            Assert.True(Editor(maximum, "<ZALDETIASecurity><OverrideLineItemMasterMaximum value=\"1\" /></ZALDETIASecurity>").BeforeNewLineAttempt(quote, false, -1));
+            quote.LineItemMasters.RemoveAt(1);
+            Assert.True(Editor(maximum).BeforeNewLineAttempt(quote, false, -1));
+        }
+
+        [Fact]
         public void NewLines_AreAddedOnceAtTheEndAndNumbered()
         {
             clsLineItemMaster existing = Line(1, 1);
