@@ -26,7 +26,7 @@ namespace ZALDETIA.UpdatePK.Tests
         }
 
         [Fact]
-        public void WithProductGroupDates_AnEditAsksToUpdateThePKOnlyForALineItsPKFilteredOutOrPastItsDates()
+        public void WithProductGroupDates_AnEditAsksToUpdateThePKOnlyForALineOnAnOlderPKItsPKFilteredOutOrPastItsDates()
         {
             string folder = Path.Combine(Path.GetTempPath(), "updatepk" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(folder);
@@ -64,6 +64,8 @@ namespace ZALDETIA.UpdatePK.Tests
                 Assert.Equal(0, questions(line => { }));
                 Assert.Equal(1, questions(line => line.UseablePermission = UseablePermissions.e_ProductGroupFilterStartStop));
                 Assert.Equal(1, questions(line => line.LineItems[0].StopQuoteDate = DateTime.Today));
+                // A line on an older PK than the newest installed (5) is asked too.
+                Assert.Equal(1, questions(line => line.ProductKnowledgeVer = 4));
             }
             finally
             {
