@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Windows.Forms;
 using TormeVex;
 using TormeVex.Quotation;
 using WeltaRia.ProgrammingPoints;
@@ -22,11 +23,11 @@ namespace ZALDETIA.UpdatePK.Tests
         }
 
         // The client's configuration from BraberenIP.config, with these settings.
-        private EditItemShared Editor(string settings)
+        private EditItemShared Editor(string settings, string security = null)
         {
             Directory.CreateDirectory(m_sFolder);
             File.WriteAllText(Path.Combine(m_sFolder, clsApplicationConfiguration.IPConfigFileName), "<config><settings " + settings + " /></config>");
-            var appObject = new clsApplicationObject { User = new clsUser(), AppConfig = new clsApplicationConfiguration(m_sFolder) };
+            var appObject = new clsApplicationObject { User = new clsUser { SecurityXML = security }, AppConfig = new clsApplicationConfiguration(m_sFolder) };
             return new EditItemShared(appObject, new ProgrammingPoints(), null);
         }
 
@@ -106,6 +107,69 @@ namespace ZALDETIA.UpdatePK.Tests
             Assert.Equal(2, line.Quantity);
             Assert.Equal(2, locked.Quantity);
             Assert.False(zero.AnyChanges || lockedResults.AnyChanges);
+        }
+
+        [Fact]
+        public void ReducingALinePastItsLastRevisionDate_SuggestsAFeeOfItsPricesTimesTheQuantityTakenOff()
+        {
+            clsLineItemMaster line = Line(1, 5);
+            line.LineItems[0].CustomerPrice = 100;
+            line.LineItems[0].LastRevisionDate = DateTime.Today.AddDays(-1);
+            line.LineItems.Add(new clsLineItem { Quantity = 5, Multiplier = 1, CustomerPrice = 50 });
+            clsQuotation quote = Quote(line);
+            EditItemShared editor = Editor("PromptForCancelFeeIfPastLRD=\"true\"", "<ZALDETIASecurity><CanChangeOrderAfterLRD value=\"1\" /></ZALDETIASecurity>");
+            double suggested = 0;
+            EditItemSharedResults results = null;
+
+            MessageBoxCloser.Answer(() => editor.ChangeQuantityWithMaxCheck(quote, 3, line, null, false, -1, false, false, out results), dialog =>
+            {
+                if (!(dialog is ZALDETIA.QuoteManagement.CancelFee))
+                    return DialogResult.Yes;
+                suggested = ((ZALDETIA.QuoteManagement.CancelFee)dialog).Amount;
+                return DialogResult.OK;
+            });
+
+            Assert.Equal(300, suggested);
+            Assert.Equal(3, line.Quantity);
+            clsLineItem fee = quote.LineItemMasters.Single(master => master.LineItemMasterID == Assert.Single(results.AddedCancelFeeLines)).LineItems.Single();
+            Assert.Equal(ConfiguratorTypes.CancellationFee, fee.ConfiguratorType);
+            Assert.Equal(300, fee.CustomerPrice);
+        }
+
+        [Fact]
+        public void APreferenceChangedInAnEdit_ReplacesTheQuotesOfTheSameBrandGroupAndName()
+        {
+            clsQuotation quote = Quote();
+            quote.ConfiguratorPreferences = new TormeVex.Preferences.clsPreferencesList
+            {
+                new TormeVex.Preferences.clsPreferences { BrandID = 4, GroupName = "Glass", Name = "Tint", AnswerName = "Clear" },
+                new TormeVex.Preferences.clsPreferences { BrandID = 4, GroupName = "Frame", Name = "Tint", AnswerName = "Oak" },
+                new TormeVex.Preferences.clsPreferences { BrandID = 5, GroupName = "Glass", Name = "Tint", AnswerName = "Clear" }
+            };
+
+            Editor("").UpdateQuotePreferences(quote, new TormeVex.Preferences.clsPreferencesList
+            {
+                new TormeVex.Preferences.clsPreferences { BrandID = 4, GroupName = "Glass", Name = "Tint", AnswerName = "Bronze" }
+            });
+
+            Assert.Equal(new[] { "4 Frame Oak", "5 Glass Clear", "4 Glass Bronze" },
+                quote.ConfiguratorPreferences.Select(p => p.BrandID + " " + p.GroupName + " " + p.AnswerName));
+            Assert.Contains("Bronze", quote.ConfiguratorPreferencesXML);
+        }
+
+        [Fact]
+        public void ANewLine_IsRefusedOnceTheQuoteHoldsItsMaximumOfLines_UnlessTheUserMayOverrideIt()
+        {
+            clsQuotation quote = Quote(Line(1, 1), Line(2, 1));
+            const string maximum = "MaximumLineItemMastersPerQuote=\"2\"";
+
+            bool refused = true;
+            string message = MessageBoxCloser.Run(() => refused = !Editor(maximum).BeforeNewLineAttempt(quote, false, -1));
+            Assert.True(refused);
+            Assert.NotNull(message);
+            Assert.True(Editor(maximum, "<ZALDETIASecurity><OverrideLineItemMasterMaximum value=\"1\" /></ZALDETIASecurity>").BeforeNewLineAttempt(quote, false, -1));
+            quote.LineItemMasters.RemoveAt(1);
+            Assert.True(Editor(maximum).BeforeNewLineAttempt(quote, false, -1));
         }
 
         [Fact]
