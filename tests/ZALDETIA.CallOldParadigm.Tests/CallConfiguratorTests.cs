@@ -54,6 +54,41 @@ namespace ZALDETIA.CallOldParadigm.Tests
         }
 
         [Fact]
+        public void ALineIsNotEditedPastATransformationReleaseOfItsBrand()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            try
+            {
+                clsDataAccess localData = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
+                Guid configuratorID = Guid.NewGuid(), version101 = Guid.NewGuid();
+                Execute(localData.GetDBConnection(),
+                    "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT)",
+                    "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT)",
+                    "INSERT INTO Configurators VALUES ('" + configuratorID + "', 1, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator')",
+                    "INSERT INTO Versions VALUES ('" + version101 + "', '" + configuratorID + "', 101, 2, 'PK101')",
+                    "CREATE TABLE TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased TEXT)",
+                    "INSERT INTO TransformationPKInfo VALUES (101, 3, 1, '2024-05-01')");
+                CallConfigurator callConfigurator = new CallConfigurator(localData.GetNewestVersion(configuratorID), null, localData, null, Guid.Empty, null, null);
+                // A line of brand 3 made with PK 100, edited on PK 101, the brand's transformation release.
+                TormeVex.Quotation.clsLineItemMaster line = new TormeVex.Quotation.clsLineItemMaster { ConfiguratorVersion = version101, ProductKnowledgeVer = 100, BrandID = 3 };
+                CallConfiguratorEditParams edit = new CallConfiguratorEditParams { LineItemMaster = line };
+                bool edited = true;
+
+                string message = MessageBoxCloser.Run(() => edited = callConfigurator.CallConfiguratorEditLineItemMaster(edit));
+
+                Assert.False(edited);
+                Assert.Equal("This line must be transformed to a newer PK version before it can be edited.", message);
+                Assert.Same(line, edit.LineItemMaster);
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+            }
+        }
+
+        [Fact]
         public void ConfiguratorWithBrandVersionsReadsItsPKDatabaseAndRefusesABrandItLacks()
         {
             string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;

@@ -1,4 +1,7 @@
 using System;
+using System.Collections.Generic;
+using System.Linq;
+using TormeVex;
 using Xunit;
 
 namespace ZALDETIA.LocalDataAccess.Tests
@@ -21,6 +24,27 @@ namespace ZALDETIA.LocalDataAccess.Tests
             // A brand without a publish version, or not in the PK version, has none.
             Assert.Equal(-1, access.GetPublishVersion(5, 101));
             Assert.Equal(-1, access.GetPublishVersion(5, 102));
+        }
+
+        [Fact]
+        public void EachConfiguratorsNewestVersionIsListedAndAPKVersionHoldsOnlyItsBrands()
+        {
+            Guid windows = Guid.NewGuid(), doors = Guid.NewGuid(), v100 = Guid.NewGuid(), v101 = Guid.NewGuid(), v7 = Guid.NewGuid();
+            db.Execute("CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT)");
+            db.Execute("CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT)");
+            db.Execute("CREATE TABLE BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT)");
+            db.Execute("INSERT INTO Configurators VALUES ('" + windows + "', 1, 'Windows', 'a.dll', 'A'), ('" + doors + "', 3, 'Doors', 'b.dll', 'B')");
+            db.Execute("INSERT INTO Versions VALUES ('" + v101 + "', '" + windows + "', 101, 2, 'PK101'), ('" + v100 + "', '" + windows + "', 100, 2, 'PK100'), ('" + v7 + "', '" + doors + "', 7, 2, 'PK7')");
+            db.Execute("INSERT INTO BrandVersions VALUES (1, 101, 5, 101), (1, 101, 6, NULL), (3, 101, 8, 101)");
+            clsDataAccess access = db.Open();
+
+            Assert.Equal(new[] { v101, v7 }, access.GetAllConfigurators(false).Select(c => c.Version).OrderBy(v => v == v7));
+            Assert.Equal(v100, access.GetVersionID(100, (ConfiguratorTypes)1));
+            // The brands of a PK version are those of its configurator's type; a brand's own PK version defaults to the version's.
+            Assert.Equal(new Dictionary<int, int> { { 5, 101 }, { 6, 101 } }, access.GetBrandPKVersions(1, 101));
+            Assert.True(access.CheckForPKVersion(windows, 101, false, false, new List<int> { 5, 6 }));
+            Assert.False(access.CheckForPKVersion(windows, 101, false, false, new List<int> { 8 }));
+            Assert.False(access.CheckForPKVersion(windows, 102, false, false, null));
         }
     }
 }

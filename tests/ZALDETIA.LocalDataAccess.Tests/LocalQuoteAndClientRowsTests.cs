@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using TormeVex.Quotation;
 using Xunit;
 
@@ -35,6 +36,21 @@ namespace ZALDETIA.LocalDataAccess.Tests
             Assert.Equal("AC-1", access.GetClientIntegrationID(clientID));
             Assert.Equal("Acme", access.GetClientBilling(clientID).ClientName);
             Assert.Equal("east", access.GetClientExtraField(clientID, 2));
+        }
+
+        [Fact]
+        public void TheProjectTreeListsTheQuotesThatAreNeitherDeletedNorAnotherQuotesChild()
+        {
+            clsDataAccess access = db.Open();
+            clsQuotation kept = new clsQuotation { QuotationID = Guid.NewGuid(), QuoteNumber = "Q-1", Status = QuoteStatus.Open };
+            clsQuotation deleted = new clsQuotation { QuotationID = Guid.NewGuid(), QuoteNumber = "Q-2", Status = QuoteStatus.Open };
+            clsQuotation child = new clsQuotation { QuotationID = Guid.NewGuid(), QuoteNumber = "Q-3", Status = QuoteStatus.Open };
+            kept.ChildQuotes.Add(new QuoteRelationShip { ParentID = kept.QuotationID, ChildID = child.QuotationID, ChildType = ChildQuoteTypes.Revision });
+            foreach (clsQuotation quote in new[] { kept, deleted, child })
+                Assert.True(access.AddSmartQuote(quote, db.UserID, false, null));
+            Assert.True(access.DeleteQuote(deleted.QuotationID));
+
+            Assert.Equal(new[] { "Q-1" }, access.GetQuoteIDs().Select(q => q.QuoteNumber));
         }
     }
 }
