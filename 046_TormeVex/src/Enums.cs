@@ -660,10 +660,11 @@ namespace TormeVex
         /// All = ~0 sets every bit (-1), so it also covers any flag added later.
         /// </summary>
         All = ~0, //~0 is complement of 0 (all bits set)
-        ConfiguratorVersion,
-        PKVersion,
-        BrandFilteredPKVersion,
-        WorkingPath,
+        // 173's names of the flags above (unnumbered they were 0 to 3, so its configurator version was never asked for).
+        ConfiguratorVersion = LatestConfiguratorVersion,
+        PKVersion = LatestPKVersion,
+        BrandFilteredPKVersion = LatestPKVersionForBrandList,
+        WorkingPath = ConfiguratorWorkingPath,
     }
 
     [System.Flags]

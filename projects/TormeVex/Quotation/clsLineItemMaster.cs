@@ -106,7 +106,7 @@ namespace TormeVex.Quotation
 
         /// <summary>
         /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields as attributes (its drawing's primes in base64), a
-        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its prices, modifiers, discounts, drawing and BOM
+        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its quantity, cancel state, prices, modifiers, discounts, drawing and BOM
         /// too, its sub-lines nested) and nested sub-lines.
         /// </summary>
         public string GetSerialization()
@@ -162,6 +162,8 @@ namespace TormeVex.Quotation
             element.SetAttribute("ProductionStatus", XmlConvert.ToString((int)item.productionStatus));
             element.SetAttribute("LeadTime", XmlConvert.ToString(item.LeadTime));
             element.SetAttribute("PurchasingLeadTime", XmlConvert.ToString(item.PurchasingLeadTime));
+            element.SetAttribute("Quantity", XmlConvert.ToString(item.Quantity));
+            element.SetAttribute("Canceled", XmlConvert.ToString((int)item.Canceled));
             element.SetAttribute("Field1", item.ExtraFields[0] ?? string.Empty);
             element.SetAttribute("Field2", item.ExtraFields[1] ?? string.Empty);
             foreach (string name in LineItemPrices)
@@ -271,6 +273,11 @@ namespace TormeVex.Quotation
             item.productionStatus = (ProductionStatus)XmlConvert.ToInt32(element.GetAttribute("ProductionStatus"));
             item.LeadTime = XmlConvert.ToInt32(element.GetAttribute("LeadTime"));
             item.PurchasingLeadTime = XmlConvert.ToInt32(element.GetAttribute("PurchasingLeadTime"));
+            if (element.HasAttribute("Quantity"))
+            {
+                item.Quantity = XmlConvert.ToSingle(element.GetAttribute("Quantity"));
+                item.Canceled = (CanceledStatus)XmlConvert.ToInt32(element.GetAttribute("Canceled"));
+            }
             item.ExtraFields[0] = element.GetAttribute("Field1");
             item.ExtraFields[1] = element.GetAttribute("Field2");
             foreach (string name in LineItemPrices)

@@ -31,19 +31,19 @@ namespace TormeVex.Quotation
         public double TotalDealerPriceWithoutDiscount { get; set; }
         public double TotalCustomerPriceWithoutDiscount { get; set; }
 
-        /// <summary>The customer's discount on the quote: amount and percent of the total without it.</summary>
+        /// <summary>The quote's discount: amount and percent of the dealer total without it (the save prices the dealer totals just before).</summary>
         public double DiscountAmount { get; set; }
         public double DiscountPercent { get; set; }
 
         public void CalculateDiscountAmount()
         {
-            DiscountAmount = TotalCustomerPriceWithoutDiscount - TotalCustomerPrice;
+            DiscountAmount = TotalDealerPriceWithoutDiscount - TotalDealerPrice;
         }
 
         /// <summary>0 for a quote without a total.</summary>
         public void CalculateDiscountPercent()
         {
-            DiscountPercent = TotalCustomerPriceWithoutDiscount == 0 ? 0 : DiscountAmount * 100 / TotalCustomerPriceWithoutDiscount;
+            DiscountPercent = TotalDealerPriceWithoutDiscount == 0 ? 0 : DiscountAmount * 100 / TotalDealerPriceWithoutDiscount;
         }
 
         /// <summary>The serialization, with its lines only when IncludeLineItemMasters.</summary>

@@ -1,0 +1,50 @@
+using TormeVex.NameValue;
+using TormeVex.Quotation;
+using Xunit;
+
+namespace TormeVex.Tests
+{
+    /// <summary>The quote rules the quote's copy, save and the server's version look-up rest on.</summary>
+    public class QuoteRulesTests
+    {
+        [Fact]
+        public void QuoteCopy_KeepsEachLineItemsQuantityAndCancelState_SoItsTotalsStay()
+        {
+            clsQuotation quote = new clsQuotation();
+            clsLineItemMaster master = new clsLineItemMaster();
+            master.LineItems.Add(new clsLineItem { Quantity = 3, ListPrice = 50, DealerExtendedPrice = 90 });
+            master.LineItems.Add(new clsLineItem { Quantity = 1, ListPrice = 70, DealerExtendedPrice = 40, Canceled = CanceledStatus.Canceled });
+            quote.AddLineItemMaster(master);
+
+            // As 043's invoice package and 293's edit copy the quote; a line crosses the configurator's domain the same way.
+            QuotePricingTotals totals = Pricing.GetQuoteTotals(quote.SmartClone(true, true), new QuotePricingParams());
+
+            Assert.Equal(150, totals.TotalListPrice, 6);
+            Assert.Equal(90, totals.DealerGrandTotal, 6);
+        }
+
+        [Fact]
+        public void SavePricing_TheDiscountIsTheDealerTotalsJustPriced()
+        {
+            // SimpleQuoteOperations.UpdatePricesBeforeSave sets the dealer totals, then works out the discount, then the customer totals.
+            clsQuotation quote = new clsQuotation { TotalDealerPriceWithoutDiscount = 1000, TotalDealerPrice = 900, TotalCustomerPriceWithoutDiscount = 500, TotalCustomerPrice = 500 };
+
+            quote.CalculateDiscountAmount();
+            quote.CalculateDiscountPercent();
+
+            Assert.Equal(100, quote.DiscountAmount, 6);
+            Assert.Equal(10, quote.DiscountPercent, 6);
+        }
+
+        [Fact]
+        public void ConfiguratorPKInformation_EachOf173sRequestFlagsAsksForItsOwnData()
+        {
+            // 173's GetCurrentConfiguratorPKInformation tests each wish with a bitwise and.
+            CurrentConfiguratorVersionData versions = CurrentConfiguratorVersionData.ConfiguratorVersion | CurrentConfiguratorVersionData.PKVersion | CurrentConfiguratorVersionData.BrandFilteredPKVersion;
+
+            Assert.NotEqual(0, (int)(CurrentConfiguratorVersionData.ConfiguratorVersion & CurrentConfiguratorVersionData.ConfiguratorVersion));
+            Assert.Equal(0, (int)(CurrentConfiguratorVersionData.ConfiguratorVersion & CurrentConfiguratorVersionData.PKVersion));
+            Assert.Equal(0, (int)(CurrentConfiguratorVersionData.WorkingPath & versions));
+        }
+    }
+}
