@@ -8,7 +8,7 @@ namespace TormeVex
     public class NumberParser
     {
         private static readonly Regex Length = new Regex(
-            @"^\s*(?:(?<feet>\d+(?:\.\d+)?)\s*'\s*-?\s*)?(?:(?<whole>\d+(?:\.\d+)?)(?:\s+|\s*-\s*|(?=\d+/))?)?(?:(?<num>\d+)\s*/\s*(?<den>\d+))?\s*""?\s*$");
+            @"^\s*(?:(?<feet>\d+(?:\.\d+)?)\s*'\s*-?\s*)?(?:(?<whole>\d+(?:\.\d+)?)(?![\d/])(?:\s+|\s*-\s*)?)?(?:(?<num>\d+)\s*/\s*(?<den>\d+))?\s*""?\s*$");
 
         /// <summary>
         /// Inches from "12", "12.5", "12 1/2", "12-1/2", "3/4", "2'" or "2' 6 1/2""; throws
