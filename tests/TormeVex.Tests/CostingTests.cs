@@ -107,5 +107,27 @@ namespace TormeVex.Tests
             Assert.Equal(80, group.GetDealerPrice(mods[0]), 10);
             Assert.True(discounts[0].Override);
         }
+
+        [Fact]
+        public void ModGroupSplit_PutsDiscountsWithTheirGroupsModsAndKeepsTheWholePriceOverrideOut()
+        {
+            // As the invoice creators (011, 043) split a line's price mods and discounts.
+            var mods = new clsNameValueVisibleList { new clsNameValueVisible("Base", "100", true) { Grouper = "G" } };
+            var overridden = new clsNameValueVisible("Whole", "5", true, false, true);
+            var discounts = new clsNameValueVisibleList
+            {
+                new clsNameValueVisible("Dealer", "20", true) { Grouper = "G" },
+                new clsNameValueVisible("Freight", "10", true) { Grouper = "F" },
+                overridden
+            };
+
+            Dictionary<string, ModGroup> groups = ModGroup.Split(mods, discounts, out clsNameValueVisible whole);
+
+            Assert.Same(overridden, whole);
+            Assert.Equal(3, discounts.Count);
+            Assert.Equal(new[] { "G", "F" }, groups.Keys);
+            Assert.Equal(20, groups["G"].GetDiscountAmount(mods[0]), 10);
+            Assert.True(groups["F"].HasNoPriceMod);
+        }
     }
 }
