@@ -56,6 +56,18 @@ namespace TormeVex.Tests
         }
 
         [Fact]
+        public void ServerSave_ALineCanceledOnTheQuoteIsTheCanceledLineItsSaveLooksFor()
+        {
+            // 293 cancels a line item with Canceled; 173's save compares it with Line, and a stored line's state (0 when not canceled) with None.
+            clsLineItem line = new clsLineItem { Canceled = CanceledStatus.Canceled };
+            LineItemExistingData stored = new LineItemExistingData(line.LineItemID) { LineExists = true, Canceled = (CanceledStatus)0 };
+
+            Assert.True(line.Canceled == CanceledStatus.Line && stored.Canceled == CanceledStatus.None);
+            Assert.Equal("Canceled", line.Canceled.ToString());
+            Assert.Equal("Active", stored.Canceled.ToString());
+        }
+
+        [Fact]
         public void ConfiguratorPKInformation_EachOf173sRequestFlagsAsksForItsOwnData()
         {
             // 173's GetCurrentConfiguratorPKInformation tests each wish with a bitwise and.
