@@ -68,6 +68,16 @@ namespace TormeVex.Tests
         }
 
         [Fact]
+        public void ServerLists_AQuoteTheServerDeletedIsTheDeletedQuoteTheyLeaveOut()
+        {
+            // 173's delete stores eDeleted; its quote tree leaves out Deleted, its template name look-up DELETED.
+            clsQuotation quote = new clsQuotation { Status = QuoteStatus.eDeleted };
+
+            Assert.True(quote.Status == QuoteStatus.Deleted && quote.Status == QuoteStatus.DELETED);
+            Assert.Equal(("eDeleted", 15, 22), (quote.Status.ToString(), (int)QuoteStatus.NotSet, (int)QuoteStatus.TEMPLATE));
+        }
+
+        [Fact]
         public void ConfiguratorPKInformation_EachOf173sRequestFlagsAsksForItsOwnData()
         {
             // 173's GetCurrentConfiguratorPKInformation tests each wish with a bitwise and.
