@@ -804,7 +804,8 @@ namespace TormeVex
         High,
         Low,
         Normal,
-        NORMAL,
+        // 173's report e-mails queue NORMAL where its older form queues Normal: one priority.
+        NORMAL = Normal,
         Medium = Normal,
     }
 

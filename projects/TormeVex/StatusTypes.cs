@@ -4,7 +4,8 @@ namespace TormeVex
     {
         Active,
         Inactive,
-        InActive,
+        // 173's client search sends InActive for the inactive clients its client list sends as Inactive (one stored status).
+        InActive = Inactive,
 
     }
 }

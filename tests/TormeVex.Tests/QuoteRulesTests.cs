@@ -1,3 +1,4 @@
+using System;
 using TormeVex.NameValue;
 using TormeVex.Quotation;
 using Xunit;
@@ -75,6 +76,21 @@ namespace TormeVex.Tests
 
             Assert.True(quote.Status == QuoteStatus.Deleted && quote.Status == QuoteStatus.DELETED);
             Assert.Equal(("eDeleted", 15, 22), (quote.Status.ToString(), (int)QuoteStatus.NotSet, (int)QuoteStatus.TEMPLATE));
+        }
+
+        [Fact]
+        public void ServerQueries_InactiveClientsAreOneStoredStatus()
+        {
+            // 173's client search asks for InActive clients, its client list for Inactive ones.
+            Assert.Equal(Convert.ToInt32(StatusTypes.Inactive), Convert.ToInt32(StatusTypes.InActive));
+            Assert.Equal("Inactive", StatusTypes.InActive.ToString());
+        }
+
+        [Fact]
+        public void ReportEmails_QueueOneNormalPriority()
+        {
+            // 173 queues a report e-mail at NORMAL, its older form and 036's caller at Normal.
+            Assert.Equal(Convert.ToInt32(EmailPriority.Normal), Convert.ToInt32(EmailPriority.NORMAL));
         }
 
         [Fact]
