@@ -5,7 +5,7 @@ using Xunit;
 
 namespace TormeVex.Tests
 {
-    /// <summary>The quote rules the quote's copy, save and the server's version look-up rest on.</summary>
+    /// <summary>The model's rules the quote's copy and save, the server's look-ups and the windows' status checks rest on.</summary>
     public class QuoteRulesTests
     {
         [Fact]
@@ -91,6 +91,16 @@ namespace TormeVex.Tests
         {
             // 173 queues a report e-mail at NORMAL, its older form and 036's caller at Normal.
             Assert.Equal(Convert.ToInt32(EmailPriority.Normal), Convert.ToInt32(EmailPriority.NORMAL));
+        }
+
+        [Fact]
+        public void PurchaseOrders_OneCanceledByTheSchedulerIsTheCanceledOneItsWindowsTakeAsSuch()
+        {
+            // 285's purchasing library sets a purchase order Canceled; its part window and 283/284 test for Cancelled.
+            Scheduling.PurchasedPartStatusEnum status = Scheduling.PurchasedPartStatusEnum.Canceled;
+
+            Assert.True(status == Scheduling.PurchasedPartStatusEnum.Cancelled);
+            Assert.Equal(("Canceled", 9), (status.ToString(), (int)Scheduling.PurchasedPartStatusEnum.Closed));
         }
 
         [Fact]

@@ -8,10 +8,12 @@ namespace TormeVex.Scheduling
         BackOrderedCancelledByVendor,
         Back_Ordered,
         Cancel,
-        Canceled,
+        // 285 cancels a purchase order as Canceled and takes one as Cancelled: one state (the later values keep theirs; in
+        // this order Mono prints each value under its own name).
+        Cancelled = Cancel + 1,
+        Canceled = Cancel + 1,
         CanceledCompleted,
-        Cancelled,
-        Closed,
+        Closed = CanceledCompleted + 2,
         ClosedAutomaticallyReceived,
         Complete,
         CompletedUnderRecieved,
