@@ -13,7 +13,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             RuleLookup lookup = dataAccess.GetRuleLookupTable(useType, lookupID);
             dataAccess.DeleteRuleLookupTable(lookupID, useType);
             if (changeControl != null && lookup != null)
-                changeControl.SaveRuleLookUpChange(lookup, ChangeControlActions.Deleted);
+                changeControl.SaveRuleLookUpChange(lookup, ChangeControlActions.Delete);
         }
     }
 }

@@ -98,7 +98,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                 }
                 else
                 {
-                    changeControl.SaveRuleLookUpChange(lookup, existing ? ChangeControlActions.Modified : ChangeControlActions.Added);
+                    changeControl.SaveRuleLookUpChange(lookup, existing ? ChangeControlActions.Alter : ChangeControlActions.Create);
                 }
             }
         }

@@ -21,6 +21,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
         {
             public readonly List<IMethodCallMessage> Calls = new List<IMethodCallMessage>();
             public readonly HashSet<string> UsedNames = new HashSet<string>();
+            private RuleLookup m_Saved;
 
             public RecordingDataAccess() : base(typeof(IEditorDataAccess)) { }
 
@@ -41,7 +42,11 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
                         break;
                     case "AddRuleLookupTable":
                         ((RuleLookup)args[0]).ID = 12;
+                        m_Saved = (RuleLookup)args[0];
                         result = true;
+                        break;
+                    case "GetRuleLookupTable":
+                        result = m_Saved;
                         break;
                 }
                 return new ReturnMessage(result, args, args.Length, call.LogicalCallContext, call);
@@ -91,6 +96,26 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
             Assert.Equal(Strings.TheNameCantHaveSpecialCharacters, Import(dataAccess, "Widths/Heights", out manager));
             Assert.Contains(PKToolsBusinessLogic.Strings.MessageLookupTableDuplicateRows, Import(dataAccess, "Heights", out manager, 2));
             Assert.DoesNotContain(dataAccess.Calls, c => c.MethodName.StartsWith("Add"));
+        }
+    
+        [Fact]
+        public void ALookupTableSavedNewThenDeletedIsLoggedAsCreatedThenDeleted()
+        {
+            var dataAccess = new RecordingDataAccess();
+            var editorDataAccess = (IEditorDataAccess)dataAccess.GetTransparentProxy();
+            var changeControl = new PKChangeControl(1, Guid.NewGuid(), "ann", editorDataAccess);
+            var records = new RuleLookupAttrRecordList();
+            records.ParentLookup.UseType = RuleLookupUseTypes.BOMLookups;
+            records.ParentLookup.LookupType = RuleLookupTypes.NonDimensional;
+            bool columnsChanged;
+
+            LookupTableHelper.SaveNonDimLookup(editorDataAccess, changeControl, records, "Lengths", 0, false, out columnsChanged);
+            LookupTableHelper.DeleteLookup(editorDataAccess, changeControl, 12, RuleLookupUseTypes.BOMLookups);
+
+            var logged = dataAccess.Calls.Where(c => c.MethodName == "SaveChangeControlChange").ToList();
+            Assert.Equal(new object[] { (int)ChangeControlActions.Create, (int)ChangeControlActions.Delete }, logged.Select(c => c.Args[0]));
+            Assert.EndsWith(" Table Lengths has been created.", (string)logged[0].Args[5]);
+            Assert.EndsWith(" Table Lengths has been deleted.", (string)logged[1].Args[5]);
         }
     }
 }
