@@ -127,6 +127,27 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         [Fact]
+        public void AFilterRuleHoldsWhereItsOwnConditionOrItsOrConditionHolds()
+        {
+            var rule = HideColonialWhereWhite();
+            SimpleRuleQuestion color = rule.ConditionInformation.Source;
+            var black = new SimpleRule { ConditionTarget = ConditionTargetType.Window, AndedRules = new SimpleRuleList(), OrRules = new SimpleRuleList() };
+            black.Source = new SimpleRuleQuestion { Type = color.Type, GroupID = color.GroupID, GroupName = color.GroupName, QuestionName = color.QuestionName, QuestionID = color.QuestionID, QuestionConditionType = color.QuestionConditionType, AnswerName = "Black" };
+            black.ConditionTypes.SourceQuestionCondition = ConditionTypes.Equal;
+            rule.ConditionInformation.OrRules.Add(black);
+
+            var filter = CompiledFilter(WindowFilterScript(rule));
+            WeltaRia.AWindow white = Unit("White"), blackUnit = Unit("Black"), bronze = Unit("Bronze");
+            filter.WindowQuestionFiltering(white);
+            filter.WindowQuestionFiltering(blackUnit);
+            filter.WindowQuestionFiltering(bronze);
+
+            Assert.False(white.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+            Assert.False(blackUnit.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+            Assert.True(bronze.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+        }
+
+        [Fact]
         public void AFilterRuleWithoutATargetQuestionIsRefusedByItsID()
         {
             var rule = HideColonialWhereWhite();
