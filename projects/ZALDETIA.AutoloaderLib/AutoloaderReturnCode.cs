@@ -31,6 +31,8 @@ namespace ZALDETIA.Autoloader
 
     /// <summary>
     /// State of a folder or file of the local Autoloader cache, as AutoloaderCacheDataAccess finds it.
+    /// Its IsCacheDataValid reports data the cache holds as WRITE_LOCK_EXISTS, the value that
+    /// AutoloaderLib reads as Valid.
     /// </summary>
     public enum AutoloaderCacheCode
     {
@@ -39,10 +41,10 @@ namespace ZALDETIA.Autoloader
         DOES_NOT_EXIST,
         WRITE_LOCK_EXISTS,
         REGENERATE,
-        Valid = VALID,
-        valid = VALID,
+        Valid = WRITE_LOCK_EXISTS,
+        valid = WRITE_LOCK_EXISTS,
         Success = VALID,
-        CacheDataValid = VALID,
+        CacheDataValid = WRITE_LOCK_EXISTS,
         CacheDataExists = WRITE_LOCK_EXISTS,
         CacheDataExpired = INVALID,
         CacheDataNotOnLocal = DOES_NOT_EXIST

@@ -164,7 +164,7 @@ namespace ZALDETIA.Autoloader
             AutoloaderCacheDataAccess globalCache = new AutoloaderCacheDataAccess { Log = m_oCache.Log };
             globalCache.Init(globalCacheLocation);
             List<string> errors = new List<string>();
-            return globalCache.IsCacheDataValid(cachePath, "*", fileCount, version, null, ref errors, false) == AutoloaderCacheCode.VALID;
+            return globalCache.IsCacheDataValid(cachePath, "*", fileCount, version, null, ref errors, false) == AutoloaderCacheCode.Valid;
         }
 
         public bool TryDeletingFilesFoldersInCache(IEnumerable<string> foldersToDelete, IEnumerable<string> filesToDelete, out string message)

@@ -84,5 +84,31 @@ namespace ZALDETIA.AutoloaderLib.Tests
             Assert.Equal(2048, missing.FileSize);
             Assert.Equal(3, missing.FileChunk);
         }
+
+        /// <summary>
+        /// Run from the service, a file that needs updating is listed only when the data cache lacks it:
+        /// IsCacheDataValid reports a cache folder holding the version's chunks as WRITE_LOCK_EXISTS.
+        /// </summary>
+        [Fact]
+        public void CompareIndividualManifest_FromTheService_LeavesOutAChangedFileTheDataCacheHolds()
+        {
+            string cache = Path.Combine(m_sRoot, "cache", "c.exe");
+            Directory.CreateDirectory(cache);
+            File.WriteAllText(Path.Combine(cache, "File.ver"), "v2:fedcba9876543210");
+            for (int i = 0; i < 3; i++)
+                File.WriteAllText(Path.Combine(cache, "c.exe.zip." + i), "chunk");
+            AutoloaderLib lib = new AutoloaderLib(m_sRoot);
+            lib.DataCacheDirectory = Path.Combine(m_sRoot, "cache");
+            lib.RunningFromService = true;
+            lib.ParseConfigFile(m_sRoot);
+            char sep = '\\';
+            string remote = ServerManifest(Entry(sep + "bin" + sep + "b.dll", "0123456789abcdef", 3, 1), Entry(sep + "c.exe", "fedcba9876543210", 2048, 3));
+            string local = lib.GenerateLocalManifest(m_sRoot, remote);
+            Assert.Throws<System.Net.WebException>(() => lib.CompareManifests(local, remote, m_sRoot));
+
+            ArrayList changes = lib.CompareIndividualManifest(local, remote, m_sRoot);
+
+            Assert.Equal(sep + "bin" + sep + "b.dll", ((FileStruct)Assert.Single(changes)).FileName);
+        }
     }
 }
