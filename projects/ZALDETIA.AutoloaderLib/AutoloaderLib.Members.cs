@@ -158,11 +158,17 @@ namespace ZALDETIA.AutoloaderLib
             }
         }
 
-        /// <summary>Uses the global data cache where the config enables it and names no local one.</summary>
+        /// <summary>
+        /// Uses the global data cache where the config enables it and names no local one; the data
+        /// access module, made when the config was read, is made again to check that folder.
+        /// </summary>
         private void LoadDataCacheOptions(Guid userID, Guid machineID, bool runningFromService)
         {
             if (m_bGlobalCacheEnabled && string.IsNullOrEmpty(DataCacheDirectory))
+            {
                 DataCacheDirectory = m_sGlobalCacheLocation;
+                InitDataAccessModule();
+            }
         }
 
         private static bool IsBaseCampInstalled()

@@ -113,6 +113,23 @@ namespace ZALDETIA.Autoloader.Tests
             Assert.Equal("new content", File.ReadAllText(Path.Combine(m_sRoot, "Temp", "a.txt")));
             Assert.Contains("<File name=\"\\a.txt\" basepath=\"\\Braberen\" status=\"closed\"", File.ReadAllText(Path.Combine(m_sRoot, "AutoloaderManifest.xml")));
         }
+
+        [Fact]
+        public void Run_FromTheService_LeavesAChangedFileItsDataCacheHolds_AndFindsNoUpdate()
+        {
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            // The global cache folder of the config holds the server's a.txt: its version file and its one chunk.
+            // The cache finds a folder by its lower-cased path and reads it by the path given, as on
+            // Windows, whose file names ignore case: here Braberen is a link to braberen.
+            string cached = Path.Combine(m_sRoot, "cache", "braberen", "a.txt");
+            Directory.CreateDirectory(cached);
+            System.Diagnostics.Process.Start("ln", "-s braberen " + Path.Combine(m_sRoot, "cache", "Braberen")).WaitForExit();
+            using (System.Security.Cryptography.MD5 md5 = System.Security.Cryptography.MD5.Create())
+                File.WriteAllText(Path.Combine(cached, "File.ver"), "v2:" + string.Concat(md5.ComputeHash(System.Text.Encoding.UTF8.GetBytes("new content")).Select(b => b.ToString("x2"))));
+            File.WriteAllText(Path.Combine(cached, "a.txt.zip.0"), "chunk");
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded }, Run("secret", "new content", false, 1));
+            Assert.False(Directory.Exists(Path.Combine(m_sRoot, "Temp")));
+        }
     
         /// <summary>A zip holding one file of the given name and text.</summary>
         private static void WriteZip(string path, string entry, string text)
