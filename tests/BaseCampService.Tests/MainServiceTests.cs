@@ -64,6 +64,14 @@ namespace BaseCampService.Tests
         }
 
         [Fact]
+        public void AutoloaderTimerRunsInsideAWindowThatWrapsPastMidnight()
+        {
+            // from an hour ago until two hours ago, the next day
+            DateTime dtNow = DateTime.Now;
+            Assert.NotEqual(DateTime.MinValue, RunServiceWithAutoloaderWindow(dtNow.AddHours(-1), dtNow.AddHours(-2), 10000));
+        }
+
+        [Fact]
         public void AutoloaderTimerWaitsOutsideItsWindow()
         {
             DateTime dtNow = DateTime.Now;
