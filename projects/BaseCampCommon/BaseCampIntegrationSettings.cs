@@ -11,8 +11,9 @@ namespace BaseCampCommon
         public void LoadFromConfig(string FilePath)
         {
             XmlElement oRoot = Encryption.LoadXml(FilePath);
-            if (oRoot != null)
-                int.TryParse(ClientConfigList.Text(oRoot, "RunInterval"), out RunInterval);
+            int iRunInterval;
+            if (oRoot != null && int.TryParse(ClientConfigList.Text(oRoot, "RunInterval"), out iRunInterval))
+                RunInterval = iRunInterval;
         }
     }
 }

@@ -157,5 +157,20 @@ namespace BaseCampService.Tests
             Assert.False(oLoaded.Licensed);
             File.Delete(sFile);
         }
+
+        [Fact]
+        public void IntegrationRunsHourlyUnlessItsSettingsNameAnInterval()
+        {
+            string sFile = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".config.enc");
+            File.WriteAllBytes(sFile, new Encryption().Encrypt("<IntegrationSettings />"));
+            BaseCampIntegrationSettings oSettings = new BaseCampIntegrationSettings();
+            oSettings.LoadFromConfig(sFile);
+            Assert.Equal(3600000, oSettings.RunInterval);
+
+            File.WriteAllBytes(sFile, new Encryption().Encrypt("<IntegrationSettings><RunInterval>60000</RunInterval></IntegrationSettings>"));
+            oSettings.LoadFromConfig(sFile);
+            Assert.Equal(60000, oSettings.RunInterval);
+            File.Delete(sFile);
+        }
     }
 }
