@@ -50,10 +50,10 @@ namespace ZALDETIA.Autoloader.Tests
         /// may sign in and whose application Braberen (installed where a.txt is) serves a.txt,
         /// in GZip chunks where zipped.
         /// </summary>
-        private HttpListener StartWebServices(int port, string serverContent, bool zipped)
+        private HttpListener StartWebServices(int port, string serverContent, bool zipped, string brands)
         {
             Directory.CreateDirectory(Path.Combine(m_sData, "Braberen"));
-            File.WriteAllText(Path.Combine(m_sData, "Users.xml"), "<Users><User Name=\"demo\" Password=\"secret\" ID=\"11111111-2222-3333-4444-555555555555\" /></Users>");
+            File.WriteAllText(Path.Combine(m_sData, "Users.xml"), "<Users><User Name=\"demo\" Password=\"secret\" ID=\"11111111-2222-3333-4444-555555555555\" Brands=\"" + brands + "\" /></Users>");
             File.WriteAllText(Path.Combine(m_sData, "Applications.xml"), "<Applications><Application Name=\"Braberen\" InstallName=\"a.txt\" Zipped=\"" + zipped + "\" /></Applications>");
             File.WriteAllText(Path.Combine(m_sData, "Braberen", "a.txt"), serverContent);
             return new BaseCampWebServices.Program(m_sData).Start("http://127.0.0.1:" + port + "/");
@@ -65,14 +65,14 @@ namespace ZALDETIA.Autoloader.Tests
         /// Runs the Autoloader of the folder with the web services up: as BaseCamp's service starts
         /// it, else with the options given after the user and password (none as the Scheduler starts it).
         /// </summary>
-        private int[] Run(string password, string serverContent, bool zipped, int runs, string[] options = null)
+        private int[] Run(string password, string serverContent, bool zipped, int runs, string[] options = null, string brands = "")
         {
             int port = SoapService.FreePort();
             Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
             WriteConfig(port, " GlobalCacheLocation=\"" + Path.Combine(m_sRoot, "cache") + "\" WebHostingServer=\"http://127.0.0.1:" + port + "\"");
             foreach (string file in new[] { "BlankBraberen.sdf", "DBSchemaUpdater.xml" })
                 File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, file), Path.Combine(m_sRoot, file));
-            using (HttpListener listener = StartWebServices(port, serverContent, zipped))
+            using (HttpListener listener = StartWebServices(port, serverContent, zipped, brands))
             {
                 int[] results = new int[runs];
                 for (int i = 0; i < runs; i++)
@@ -181,6 +181,22 @@ namespace ZALDETIA.Autoloader.Tests
             AutoloaderLib.AutoloaderLib local = new AutoloaderLib.AutoloaderLib(m_sRoot);
             Assert.Equal(12, local.GetCurrentPKVer(new Guid(AutoloaderLib.AutoloaderLib.CONFIGURATOR_ID)));
             Assert.Equal(new[] { "0:", "3:Acme" }, local.GetLocalBrandVersions(0, 12).Select(b => b.BrandID + ":" + b.BrandName).OrderBy(b => b));
+        }
+
+        [Fact]
+        public void Run_ForAUserOfOneBrand_GetsTheMainPKAndThatBrandsPKOnly()
+        {
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            ServeConfigurator();
+            File.WriteAllText(Path.Combine(m_sData, "Brands.xml"), "<Brands><Brand ID=\"3\" BackendName=\"Acme\" /><Brand ID=\"4\" BackendName=\"Other\" /></Brands>");
+            string pk = Path.Combine(m_sData, "Braberen", "Configurators", "DR", "pk12");
+            WriteZip(Path.Combine(pk, "pk12.zip"), "ParadigmPlus.db3", "main");
+            WriteZip(Path.Combine(pk, "Acme", "Acme12.zip"), "ParadigmPlus.db3", "acme");
+            WriteZip(Path.Combine(pk, "Other", "Other12.zip"), "ParadigmPlus.db3", "other");
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1, new string[0], "3"));
+            Assert.Equal("main", File.ReadAllText(Path.Combine(m_sRoot, "Configurators", "DR", "pk12", "ParadigmPlus.db3")));
+            Assert.Equal("acme", File.ReadAllText(Path.Combine(m_sRoot, "Configurators", "DR", "pk12", "Acme", "ParadigmPlus.db3")));
+            Assert.False(Directory.Exists(Path.Combine(m_sRoot, "Configurators", "DR", "pk12", "Other")));
         }
 
         [Fact]
