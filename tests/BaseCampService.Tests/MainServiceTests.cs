@@ -64,6 +64,14 @@ namespace BaseCampService.Tests
         }
 
         [Fact]
+        public void AutoloaderTimerRunsInsideAWindowThatWrapsPastMidnight()
+        {
+            // from an hour ago until two hours ago, the next day
+            DateTime dtNow = DateTime.Now;
+            Assert.NotEqual(DateTime.MinValue, RunServiceWithAutoloaderWindow(dtNow.AddHours(-1), dtNow.AddHours(-2), 10000));
+        }
+
+        [Fact]
         public void AutoloaderTimerWaitsOutsideItsWindow()
         {
             DateTime dtNow = DateTime.Now;
@@ -147,6 +155,21 @@ namespace BaseCampService.Tests
             oLoaded.LoadFromConfig(sFile);
             Assert.Equal("Dealer", oLoaded.IntegrationName);
             Assert.False(oLoaded.Licensed);
+            File.Delete(sFile);
+        }
+
+        [Fact]
+        public void IntegrationRunsHourlyUnlessItsSettingsNameAnInterval()
+        {
+            string sFile = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".config.enc");
+            File.WriteAllBytes(sFile, new Encryption().Encrypt("<IntegrationSettings />"));
+            BaseCampIntegrationSettings oSettings = new BaseCampIntegrationSettings();
+            oSettings.LoadFromConfig(sFile);
+            Assert.Equal(3600000, oSettings.RunInterval);
+
+            File.WriteAllBytes(sFile, new Encryption().Encrypt("<IntegrationSettings><RunInterval>60000</RunInterval></IntegrationSettings>"));
+            oSettings.LoadFromConfig(sFile);
+            Assert.Equal(60000, oSettings.RunInterval);
             File.Delete(sFile);
         }
     }
