@@ -619,6 +619,9 @@ Partial Public Class SharedLibrary
                         ret = RoundDownTarget
                     Case GeneralMath.RoundDirection.Up
                         ret = RoundUpTarget
+                    Case Else
+                        ' The other names (Nearest, AwayFromZero, vsaRound...) round as GeneralMath reads them.
+                        ret = GeneralMath.Round(SourceValue, Tolerance, RoundingDirection)
                 End Select
             End If
 

@@ -90,4 +90,17 @@ Public Class WindowDimensionLogicTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ARoughOpeningsSquareFeetAreRoundedToTheNearestHundredth()
+        Using database As New LocalDatabase()
+            Dim unit = HungUnit()
+            DirectCast(unit, AWindow).LibraryObject.DataAccess = database.Open()
+            DirectCast(unit, AWindow).Width = 30
+            unit.ParentWindowset.PropertyBag = New Hashtable
+
+            ' 30 by 58 1/2 is 12.1875 square feet (the pricing rules' sq ft charge reads it): 12.19, not cut to 12.18.
+            Assert.Equal(12.19F, WeltaRia.PKLibrary.CSSharedFunctions.CustomValue("CalculateRoughOpeningSQFT", Nothing, unit))
+        End Using
+    End Sub
+
 End Class
