@@ -100,4 +100,21 @@ Public Class PricingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ACustomGlassTypesVinylAddOnIsItsQuotedCostOverTheFixedDivisorsRoundedUpToAWholeAmount()
+        Dim pricing As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1017", "Pricing_MM_2021", 0)
+        Dim unit As New Window With {.Grilleapp = New clsGrilleApp}
+        DirectCast(unit, AWindow).SeriesName = "Latitude Series"
+        Answer(unit, "Unit", "Unit Type", "Complete Unit")
+        Dim glass As New Window
+        DirectCast(unit, AWindow).SubUnits.Add(glass)
+        DirectCast(glass, AWindow).ParentWindow = unit
+        Answer(glass, "Glass", "Glass Type", "Custom")
+        glass.QuestionGroups("Glass").Questions.Add(New Question With {.BackendName = "Custom Glass Type Quoted Cost", .CurrentStringValue = "91"})
+
+        ' 91 / 0.5 / 0.45 is 404.44: the rule's Round(..., 1, 2) rounds up (2 is Up, as 253's rounding samples pair them), to 405.
+        Dim found As Boolean
+        Assert.Equal(405.0F, pricing.CustomValue("ReturnCustomGlassTypeAddonPrice", New VSACommon, glass, found))
+    End Sub
+
 End Class
