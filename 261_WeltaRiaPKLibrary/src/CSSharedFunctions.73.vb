@@ -19,7 +19,7 @@ Partial Public Class CSSharedFunctions
         End If
 
         If Not oWindowset Is Nothing Then
-            Dim oOffsetSetting As OffsetSettings = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", oWindowset, WeltaRia.TipToTipTypes.TipToTipRO)
+            Dim oOffsetSetting As OffsetSettings = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", oWindowset, WeltaRia.TipToTipTypes.RoughOpening)
 
             ' Inches squared divided by 144 gives square feet. For example, 36 x 60 with zero
             ' offsets is 2160 / 144 = 15.00.
@@ -39,7 +39,7 @@ Partial Public Class CSSharedFunctions
         End If
 
         If Not oWindowset Is Nothing Then
-            Dim oOffsetSetting As OffsetSettings = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", oWindowset, WeltaRia.TipToTipTypes.TipToTipRO)
+            Dim oOffsetSetting As OffsetSettings = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", oWindowset, WeltaRia.TipToTipTypes.RoughOpening)
             ' For example, 36 + 60 with zero offsets is 96, rounded to a step of 1.
             Dim fValue As Single = (oWindow.Width + oOffsetSetting.LeftSideOffset + oOffsetSetting.RightSideOffset + oWindow.Height + oOffsetSetting.TopOffset + oOffsetSetting.BottomOffset)
 
@@ -58,7 +58,7 @@ Partial Public Class CSSharedFunctions
         End If
 
         If Not oWindowset Is Nothing Then
-            Dim oOffsetSetting As OffsetSettings = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", oWindowset, WeltaRia.TipToTipTypes.TipToTipRO)
+            Dim oOffsetSetting As OffsetSettings = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", oWindowset, WeltaRia.TipToTipTypes.RoughOpening)
             Dim fValue As Single
             ' (W + H) * 2 / 12. For example, (36 + 60) * 2 / 12 = 16 ft.
             fValue = ((oWindow.Width + oOffsetSetting.LeftSideOffset + oOffsetSetting.RightSideOffset + oWindow.Height + oOffsetSetting.TopOffset + oOffsetSetting.BottomOffset) * 2 / 12)
@@ -130,7 +130,7 @@ Partial Public Class CSSharedFunctions
         End If
 
         If Not oWindowset Is Nothing Then
-            Dim oOffsetSetting As OffsetSettings = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", oWindowset, WeltaRia.TipToTipTypes.TipToTipRO)
+            Dim oOffsetSetting As OffsetSettings = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", oWindowset, WeltaRia.TipToTipTypes.RoughOpening)
             Dim fValue As Single
             ' For example, (36 + 60 * 2) / 12 = 13.00 ft with zero offsets.
             fValue = ((oWindow.Width + oOffsetSetting.LeftSideOffset + oOffsetSetting.RightSideOffset + (oWindow.Height + oOffsetSetting.TopOffset + oOffsetSetting.BottomOffset) * 2) / 12)

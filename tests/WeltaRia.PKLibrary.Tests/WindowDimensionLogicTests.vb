@@ -91,15 +91,22 @@ Public Class WindowDimensionLogicTests
     End Sub
 
     <Fact>
-    Public Sub ARoughOpeningsSquareFeetAreRoundedToTheNearestHundredth()
+    Public Sub ARoughOpeningsSquareFeetTakeTheRoughOpeningOffsetsAndAreRoundedToTheNearestHundredth()
         Using database As New LocalDatabase()
             Dim unit = HungUnit()
             DirectCast(unit, AWindow).LibraryObject.DataAccess = database.Open()
             DirectCast(unit, AWindow).Width = 30
-            unit.ParentWindowset.PropertyBag = New Hashtable
+            Dim windowset = unit.ParentWindowset
+            windowset.PropertyBag = New Hashtable
 
             ' 30 by 58 1/2 is 12.1875 square feet (the pricing rules' sq ft charge reads it): 12.19, not cut to 12.18.
             Assert.Equal(12.19F, WeltaRia.PKLibrary.CSSharedFunctions.CustomValue("CalculateRoughOpeningSQFT", Nothing, unit))
+
+            ' The rough opening offsets the dimension logic keeps on the window set (a loaded one, not recalculated): 31 by 59 1/2.
+            For Each side In {"Left", "Right", "Top", "Bottom"}
+                windowset.Dimensions.Add(New Dimension With {.BackendName = "RoughOpening " & side & " Offset", .Value = 0.5})
+            Next
+            Assert.Equal(12.81F, WeltaRia.PKLibrary.CSSharedFunctions.CustomValue("CalculateRoughOpeningSQFT", Nothing, unit))
         End Using
     End Sub
 
