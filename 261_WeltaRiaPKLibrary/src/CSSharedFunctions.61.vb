@@ -721,7 +721,7 @@ Partial Public Class CSSharedFunctions
                 If oWindow IsNot Nothing AndAlso oWindow.ParentWindowset IsNot Nothing Then
                     Dim dCurrentROW As Single = CustomValue("GetBoxSizeWidth", oCommon, oWindow)
                     Dim oOffsets As OffsetSettings
-                    oOffsets = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsetsWindow", {oWindow.ParentWindowset, TipToTipTypes.ROtoBS, oWindow})
+                    oOffsets = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsetsWindow", {oWindow.ParentWindowset, TipToTipTypes.RoughOpening, oWindow})
                     ' The rough opening width is the box width plus the RO-to-box offsets on both
                     ' sides, taken for this window. Example: 35.5 + 0.75 + 0.75 = 37.
                     dCurrentROW = dCurrentROW + oOffsets.LeftSideOffset + oOffsets.RightSideOffset
@@ -731,7 +731,7 @@ Partial Public Class CSSharedFunctions
                 If oWindow IsNot Nothing AndAlso oWindow.ParentWindowset IsNot Nothing Then
                     Dim dCurrentROH As Single = CustomValue("GetBoxSizeHeight", oCommon, oWindow)
                     Dim oOffsets As OffsetSettings
-                    oOffsets = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsetsWindow", {oWindow.ParentWindowset, TipToTipTypes.ROtoBS, oWindow})
+                    oOffsets = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsetsWindow", {oWindow.ParentWindowset, TipToTipTypes.RoughOpening, oWindow})
                     ' Same rule for height: the box height plus the top and bottom offsets.
                     dCurrentROH = dCurrentROH + oOffsets.TopOffset + oOffsets.BottomOffset
                     Return dCurrentROH
@@ -743,7 +743,7 @@ Partial Public Class CSSharedFunctions
                     ' The next-largest cases get their offsets from GetTipToTipOffsets on the
                     ' windowset without passing the window. The current-size cases above pass the
                     ' window.
-                    oOffsets = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", {oWindow.ParentWindowset, TipToTipTypes.ROtoBS})
+                    oOffsets = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", {oWindow.ParentWindowset, TipToTipTypes.RoughOpening})
                     dNextCurrentROW = dNextCurrentROW + oOffsets.LeftSideOffset + oOffsets.RightSideOffset
                     Return dNextCurrentROW
                 End If
@@ -751,7 +751,7 @@ Partial Public Class CSSharedFunctions
                 If oWindow IsNot Nothing AndAlso oWindow.ParentWindowset IsNot Nothing Then
                     Dim dNextCurrentROH As Single = CustomValue("GetNextLargestBSHeight", oCommon, oWindow)
                     Dim oOffsets As OffsetSettings
-                    oOffsets = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", {oWindow.ParentWindowset, TipToTipTypes.ROtoBS})
+                    oOffsets = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", {oWindow.ParentWindowset, TipToTipTypes.RoughOpening})
                     dNextCurrentROH = dNextCurrentROH + oOffsets.TopOffset + oOffsets.BottomOffset
                     Return dNextCurrentROH
                 End If
@@ -761,7 +761,7 @@ Partial Public Class CSSharedFunctions
                     Dim iNumberWide As Single = 1
                     If oWindow.ParentWindowset.LayoutQuestions("Number Wide") IsNot Nothing Then iNumberWide = oWindow.ParentWindowset.LayoutQuestions("Number Wide").CurrentFloatValue
                     Dim oOffsets As OffsetSettings
-                    oOffsets = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", {oWindow.ParentWindowset, TipToTipTypes.ROtoBS})
+                    oOffsets = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", {oWindow.ParentWindowset, TipToTipTypes.RoughOpening})
                     ' Offsets are added once for the whole row, not once per unit. Example: 30 × 3
                     ' + 0.5 + 0.5 = 91. Number Wide stays 1 when the question is absent.
                     dNextCurrentROW = dNextCurrentROW * iNumberWide + oOffsets.LeftSideOffset + oOffsets.RightSideOffset
@@ -773,7 +773,7 @@ Partial Public Class CSSharedFunctions
                     Dim iNumberHigh As Single = 1
                     If oWindow.ParentWindowset.LayoutQuestions("Number High") IsNot Nothing Then iNumberHigh = oWindow.ParentWindowset.LayoutQuestions("Number High").CurrentFloatValue
                     Dim oOffsets As OffsetSettings
-                    oOffsets = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", {oWindow.ParentWindowset, TipToTipTypes.ROtoBS})
+                    oOffsets = oWindow.LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", "GetTipToTipOffsets", {oWindow.ParentWindowset, TipToTipTypes.RoughOpening})
                     ' Same rule for height: the unit height times Number High, which defaults to
                     ' 1, plus the top and bottom offsets once.
                     dNextCurrentROH = dNextCurrentROH * iNumberHigh + oOffsets.TopOffset + oOffsets.BottomOffset

@@ -107,6 +107,8 @@ Public Class WindowDimensionLogicTests
                 windowset.Dimensions.Add(New Dimension With {.BackendName = "RoughOpening " & side & " Offset", .Value = 0.5})
             Next
             Assert.Equal(12.81F, WeltaRia.PKLibrary.CSSharedFunctions.CustomValue("CalculateRoughOpeningSQFT", Nothing, unit))
+            ' The rough opening width and height take the same offsets on the box size.
+            Assert.Equal(31.0F, WeltaRia.PKLibrary.CSSharedFunctions.CustomValue("GetRoughOpeningWidth", Nothing, unit))
         End Using
     End Sub
 
