@@ -1,11 +1,14 @@
 using System;
 using System.Collections.Generic;
+using System.IO;
 using PrineDex;
 using TormeVex;
+using TormeVex.NameValue;
 using TormeVex.Quotation;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;
 using Xunit;
+using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.User;
 
@@ -93,6 +96,96 @@ namespace GarvaFen.Tests
             string sMessage = MessageBoxCloser.Run(() => Assert.False(m_oPoints.BeforeRunCustomIntegration(new BeforeRunCustomIntegrationData(m_oAppObject, new clsQuotation(), DirtyStatus.Dirty))));
             Assert.Equal("There are changes on current quote. Please first save quote then Export BOM.", sMessage);
             Assert.True(m_oPoints.BeforeRunCustomIntegration(new BeforeRunCustomIntegrationData(m_oAppObject, new clsQuotation(), DirtyStatus.Saved)));
+        }
+
+        /// <summary>The server database: the client's prepay status, the workflows by ID and its clock.</summary>
+        private class Server : ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL
+        {
+            public bool Prepay;
+            public DateTime Clock;
+            public override bool GetPrepayStatus(Guid ClientID) { return Prepay; }
+            public override Workflow GetWorkflow(int workflowID) { return new Workflow { WorkflowID = workflowID }; }
+            public override DateTime GetServerTime() { return Clock; }
+        }
+
+        /// <summary>A manufacturer's app object on the server, with the client's custom configuration read from its folder.</summary>
+        private static clsApplicationObject Manufacturer(Server server, string customXml)
+        {
+            string sFolder = Path.Combine(Path.GetTempPath(), "garvafen" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(sFolder);
+            File.WriteAllText(Path.Combine(sFolder, clsApplicationConfiguration.IPConfigFileName), "<config><CustomXML>" + customXml + "</CustomXML></config>");
+            clsApplicationConfiguration oConfig = new clsApplicationConfiguration(sFolder);
+            Directory.Delete(sFolder, true);
+            return new clsApplicationObject { User = new clsUser { Manufacturer = true }, AppConfig = oConfig, RemoteDataAccessSQL = server };
+        }
+
+        [Fact]
+        public void AnOrderedQuoteGetsTheWorkflowMappedToItsExactCombinationOfTriggers()
+        {
+            Server oServer = new Server { Prepay = true };
+            clsApplicationObject oAppObject = Manufacturer(oServer, "<WorkflowAssociations>"
+                + "<A><WorkflowID>11</WorkflowID><WorkflowType>1</WorkflowType></A><A><WorkflowID>15</WorkflowID><WorkflowType>5</WorkflowType></A></WorkflowAssociations>");
+            m_oPoints.BeforeLaunchBraberen(new BeforeLaunchBraberenInfo(oAppObject));
+            clsQuotation oQuote = new clsQuotation { QuotationID = Guid.NewGuid(), QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = "<QuoteHeaderXML />" } };
+            clsLineItemMaster oLine = new clsLineItemMaster();
+            clsLineItem oItem = new clsLineItem();
+            oItem.ExtraDataClass.ExtraFields.Add(new clsNameValue("DelayOrder", "1"));
+            oLine.LineItems.Add(oItem);
+            oQuote.AddLineItemMaster(oLine);
+
+            // Prepay client and a delayed line: type 5, and the order's submission time is kept.
+            Assert.True(m_oPoints.OrderStartWorkflow(new OrderStartWorkflowParams(oAppObject, oQuote)));
+            Assert.NotEqual(string.Empty, oQuote.ExtraFields[9]);
+            Assert.Equal(15, m_oPoints.FindWorkflow(new FindWorkflowParams(oAppObject, oQuote)).WorkflowTemplate.WorkflowID);
+
+            oItem.ExtraDataClass.ExtraFields.Clear();
+            Assert.True(m_oPoints.OrderStartWorkflow(new OrderStartWorkflowParams(oAppObject, oQuote)));
+            Assert.Equal(11, m_oPoints.FindWorkflow(new FindWorkflowParams(oAppObject, oQuote)).WorkflowTemplate.WorkflowID);
+
+            // A delayed line alone (type 4) has no mapping of its own; with no trigger at all the quote has no workflow.
+            oServer.Prepay = false;
+            oItem.ExtraDataClass.ExtraFields.Add(new clsNameValue("DelayOrder", "1"));
+            Assert.True(m_oPoints.OrderStartWorkflow(new OrderStartWorkflowParams(oAppObject, oQuote)));
+            Assert.False(m_oPoints.FindWorkflow(new FindWorkflowParams(oAppObject, oQuote)).Success);
+            oItem.ExtraDataClass.ExtraFields.Clear();
+            Assert.False(m_oPoints.OrderStartWorkflow(new OrderStartWorkflowParams(oAppObject, oQuote)));
+        }
+
+        [Fact]
+        public void TheServerTimeZoneIsTheLocalOffsetPlusTheServerClocksLeadToTheNearestMinute()
+        {
+            Server oServer = new Server { Clock = DateTime.Now.Add(new TimeSpan(1, 2, 10)) };
+            clsApplicationObject oAppObject = Manufacturer(oServer, string.Empty);
+
+            m_oPoints.AfterLaunchBraberen(new AfterLaunchBraberenInfo(oAppObject));
+            Assert.Equal(TimeSpan.FromMinutes(Math.Round((TimeZoneInfo.Local.BaseUtcOffset + new TimeSpan(1, 2, 10)).TotalMinutes)), ProgrammingPoints.ServerTimeZone.BaseUtcOffset);
+
+            // A dealer keeps local time.
+            oAppObject.User.Manufacturer = false;
+            m_oPoints.AfterLaunchBraberen(new AfterLaunchBraberenInfo(oAppObject));
+            Assert.Equal(TimeZoneInfo.Local, ProgrammingPoints.ServerTimeZone);
+        }
+
+        [Fact]
+        public void TheBOMExportWritesOneRowAPartWithItsAssemblyAndLineTotals()
+        {
+            PartBom oFrame = new PartBom { PartName = "F1", ItemDescription = "Jamb 5\"", ItemNumber = "100", ItemQuantity = 4, ItemCost = 2.5f, UoM = "EA", ExtendedCost = 10 };
+            PartBom oSash = new PartBom { PartName = "S1", ItemNumber = "200", ItemQuantity = 1, ItemCost = 6, UoM = "EA", ExtendedCost = 6 };
+            QuoteBomCost oCost = new QuoteBomCost { QuoteNumber = "1205", LineBomList = new List<LineBom> { new LineBom {
+                LineNumber = "3-2", LineDescription = "Casement", ListPrice = 900, DealerPrice = 600, CustomerPrice = 750, PKVersion = "7", BomPKVersion = "6",
+                AssebmlyBomList = new List<AssebmlyBom> { new AssebmlyBom { Assembly = "Frame", PartBomList = new List<PartBom> { oFrame } }, new AssebmlyBom { Assembly = "Sash", PartBomList = new List<PartBom> { oSash } } } } } };
+            string sFolder = Path.GetTempPath();
+            string sFile = "garvafen" + Guid.NewGuid().ToString("N") + ".csv";
+
+            new AlveVioExportBom().GenerateCSVDataToExport(oCost).Save(sFile, sFolder);
+            string[] asRows = File.ReadAllText(Path.Combine(sFolder, sFile)).Split('\n');
+            File.Delete(Path.Combine(sFolder, sFile));
+
+            Assert.Equal(4, asRows.Length);
+            Assert.StartsWith("\"Quote Number\",\"Line Number\",", asRows[0]);
+            Assert.Equal("\"1205\",\"3-2\",\"Casement\",\"Frame\",\"F1\",\"Jamb 5\"\"\",\"100\",\"4\",\"2.5\",\"EA\",\"10\",\"10\",\"16\",\"900\",\"600\",\"750\",\"7\",\"6\",", asRows[1]);
+            Assert.Equal("\"1205\",\"3-2\",\"Casement\",\"Sash\",\"S1\",\"\",\"200\",\"1\",\"6\",\"EA\",\"6\",\"6\",\"16\",\"900\",\"600\",\"750\",\"7\",\"6\",", asRows[2]);
+            Assert.Equal(string.Empty, asRows[3]);
         }
     }
 }

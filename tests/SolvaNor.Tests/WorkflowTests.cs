@@ -1,5 +1,8 @@
 using System;
+using System.Collections.Generic;
 using System.Globalization;
+using System.IO;
+using System.Linq;
 using TormeVex.NameValue;
 using TormeVex.Quotation;
 using Xunit;
@@ -108,6 +111,65 @@ namespace SolvaNor.Tests
 
             SolvaNor.ClearCustomQuoteHeaderERP(quote);
             Assert.Contains("<ERPNumber></ERPNumber>", quote.QuoteHeader.QuoteHeaderXML);
+        }
+
+        [Fact]
+        public void AQuantityConditionReachedAcrossTheQuoteMarksTheLinesThatNameIt()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "solvanor" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            File.WriteAllText(Path.Combine(folder, clsApplicationConfiguration.IPConfigFileName),
+                "<config><CustomXML><QuantityBasedReview><C><Value>Impact</Value><Quantity>10</Quantity></C></QuantityBasedReview></CustomXML></config>");
+            clsApplicationObject appObject = new clsApplicationObject { User = new clsUser(), AppConfig = new clsApplicationConfiguration(folder) };
+            Directory.Delete(folder, true);
+            clsLineItem impact = Line("ReviewQuantityConditions", "Impact glass");
+            clsLineItem second = Line("ReviewQuantityConditions", "impact");
+            clsLineItem plain = Line();
+            impact.Quantity = 6;
+            second.Quantity = 4;
+            plain.Quantity = 20;
+            clsQuotation quote = Quote(impact, second, plain);
+            SolvaNor.ResetLIMExtraFieldsOnQuote(quote);
+            string triggers = null;
+
+            Assert.True(SolvaNor.IsLineItemMatchSuperServiceWorkflow(quote, appObject, impact));
+            Assert.False(SolvaNor.IsLineItemMatchSuperServiceWorkflow(quote, appObject, plain));
+            Assert.True(SolvaNor.IsMatchSuperServiceWorkflow(quote, appObject, ref triggers));
+            Assert.Equal("ReviewQuantitiy", triggers);
+
+            second.Quantity = 3;
+            Assert.False(SolvaNor.IsLineItemMatchSuperServiceWorkflow(quote, appObject, impact));
+        }
+
+        /// <summary>The server database: the user's licences and each client's.</summary>
+        private class Server : ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL
+        {
+            public readonly List<int> UserLicenses = new List<int> { 3, 4 };
+            public readonly Dictionary<Guid, int> ClientLicenses = new Dictionary<Guid, int>();
+            public override List<int> GetLicenseIDsForUser(Guid userID, string applicationName) { return UserLicenses; }
+            public override int GetLicenseIDForClient(Guid clientID, string applicationName) { return ClientLicenses[clientID]; }
+            public override NameGUIDList GetAllClientsForUser(Guid UserID, bool bManufacturer)
+            {
+                NameGUIDList clients = new NameGUIDList();
+                clients.AddRange(ClientLicenses.Keys.Select(id => new NameGUID { ID = id }));
+                return clients;
+            }
+        }
+
+        [Fact]
+        public void AUsersClientsAreNarrowedToThoseUnderOneOfTheUsersLicences()
+        {
+            Server server = new Server();
+            Guid licensed = Guid.NewGuid();
+            server.ClientLicenses[licensed] = 3;
+            server.ClientLicenses[Guid.NewGuid()] = 9;
+            clsApplicationObject appObject = new clsApplicationObject { RemoteDataAccessSQL = server };
+
+            Assert.Equal(new[] { licensed }, SolvaNor.GetLicensedClientsForUser(appObject, Guid.NewGuid(), false, "Quotes").Cast<NameGUID>().Select(client => client.ID));
+
+            // A user licensed for client 0 (the factory's) is not narrowed: the list stays empty.
+            server.UserLicenses.Add(0);
+            Assert.Empty(SolvaNor.GetLicensedClientsForUser(appObject, Guid.NewGuid(), false, "Quotes"));
         }
     }
 }
