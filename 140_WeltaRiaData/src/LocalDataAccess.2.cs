@@ -287,10 +287,10 @@ namespace WeltaRia.Data
 								DataAccessStatic.WritePKCacheError(item, ex, m_oAppConfig);
 							}
 							break;
-						case PKDLLTypes.ProductLine:
+						case PKDLLTypes.PKLibrary:
 							try
 							{
-								// Product line entries are refreshed only for class names already
+								// PK library entries are refreshed only for class names already
 								// cached under this ID. When the ID has no entry yet, the indexer
 								// below throws, and the catch logs it.
 								if (cache.PKLibraryLimit == 0 || cache.BrandCache[item.BrandID].PKLibraryCacheClass.ContainsKey(item.ID))

@@ -27,11 +27,11 @@ namespace WeltaRia
             return cache.TryGetValue(id, out info) && info.Window != null;
         }
 
+        /// <summary>Whether the ID and class name are listed (the class factory lists a PK library's classes before the data access makes them).</summary>
         public static bool ContainsKeyPair(this Dictionary<int, PKLibraryCacheInfoList> cache, int id, string className)
         {
             PKLibraryCacheInfoList list;
-            PKLibraryCacheInfo info;
-            return cache.TryGetValue(id, out list) && list.TryGetValue(className, out info) && info.PKLibrary != null;
+            return cache.TryGetValue(id, out list) && list.ContainsKey(className);
         }
 
         public static void AddWindowClass(this Dictionary<int, PKCachedData> brandCache, int brandID, int id, int mruNumber, AWindow window)

@@ -158,10 +158,33 @@ public class LocalDataAccessTests : IDisposable
             DateTime.Today, null, new CentralizedProductFilterRuleSet(), WebConfiguratorContext.Unknown));
     }
 
-    /// <summary>The class factory the program hands in: here the generic window set for every moniker.</summary>
+    [Fact]
+    public void ThePKCacheHoldsThePKLibraryClassesTheFactoryListedAndServesThem()
+    {
+        using (LocalDataAccess data = Open())
+        {
+            // The class factory's cache pass lists the PK library's classes with no object yet.
+            PKDataCache cache = new PKDataCache(PKCacheLogLevels.None);
+            PKLibraryCacheInfoList classes = new PKLibraryCacheInfoList(typeof(Pricing).Assembly);
+            classes.Add("Pricing", new PKLibraryCacheInfo(null, typeof(Pricing).Assembly, 0, 3, "Pricing", data.CurrentBrandID));
+            cache.BrandCache.Add(data.CurrentBrandID, new PKCachedData());
+            cache.BrandCache[data.CurrentBrandID].PKLibraryCacheClass.Add(3, classes);
+            PKDLLInfoByVersionList dlls = new PKDLLInfoByVersionList { new PKDLLInfoByVersion { PKDLLType = PKDLLTypes.PKLibrary, ID = 3, BrandID = data.CurrentBrandID, BaseDLLName = "PK3.dll" } };
+
+            data.GeneratePKCache(cache, new System.Collections.Generic.List<PKDLLTypes>(), dlls, new System.Collections.Generic.List<int>());
+            data.PKDataCache = cache;
+
+            AVSAPKLibrary cached = Assert.IsType<Pricing>(classes["Pricing"].PKLibrary);
+            Assert.Same(cached, data.GetPKLibrary(3, "Pricing"));
+        }
+    }
+
+    private class Pricing : AVSAPKLibrary { }
+
+    /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class.</summary>
     private class ClassFactory : IASIClassFactory
     {
-        public object GetObject(string Type, string ID, string Moniker, int BrandID) { return Type == "windowset" ? new Windowset() : null; }
+        public object GetObject(string Type, string ID, string Moniker, int BrandID) { return Type == "windowset" ? new Windowset() : Type == "pklibrary" ? new Pricing() : (object)null; }
         public object GetObject(string Type, string ID, int BrandID) { return null; }
         public object GetObject(string Type, int BrandID, out Exception FailedException) { FailedException = null; return null; }
         public object GetObject(string Type, int BrandID) { return null; }
