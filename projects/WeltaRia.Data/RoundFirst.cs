@@ -7,7 +7,6 @@ namespace WeltaRia.Data
         HeightBothWidth,
         WidthBothHeight,
         Width,
-        FIT,
         Area,
         Base,
         Both,
@@ -59,6 +58,8 @@ namespace WeltaRia.Data
         Up,
         W,
         Width_Wins,
-        Yes
+        Yes,
+        /// <summary>The default of the local float lookups: width first, as the string and server lookups' default.</summary>
+        FIT = Width
     }
 }

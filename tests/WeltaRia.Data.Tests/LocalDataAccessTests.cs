@@ -179,6 +179,25 @@ public class LocalDataAccessTests : IDisposable
         }
     }
 
+    [Fact]
+    public void ADimensionalPriceLookupWithTheDefaultRoundingTriesTheExactSizeThenRoundsTheWidthFirst()
+    {
+        Execute("CREATE TABLE dimpricing (pricecode text, groupid text, width real, height real, price real)",
+                "INSERT INTO dimpricing VALUES ('Casement', '0', 30, 39, 100)",
+                "INSERT INTO dimpricing VALUES ('Casement', '0', 29, 40, 200)",
+                "INSERT INTO dimpricing VALUES ('Casement', '0', 29, 39, 300)");
+        using (LocalDataAccess data = Open())
+        {
+            // The PK library's call: price table, group, size, return code, price book.
+            PricingReturnCodes code = PricingReturnCodes.NOTFOUND;
+            Assert.Equal(300f, data.LookupPricingDim("Casement", "0", 29f, 39f, ref code, 0));
+            Assert.Equal(PricingReturnCodes.DontRound, code);
+            Execute("DELETE FROM dimpricing WHERE price = 300");
+            Assert.Equal(100f, data.LookupPricingDim("Casement", "0", 29f, 39f, ref code, 0));
+            Assert.Equal(PricingReturnCodes.RoundWidth, code);
+        }
+    }
+
     private class Pricing : AVSAPKLibrary { }
 
     /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class.</summary>
