@@ -4,9 +4,6 @@ namespace WeltaRia
     public enum PKDataMethods
     {
         GetTreeByTypeAndBrand,
-        Database,
-        InjectedWithDatabaseFallback,
-        Injected,
         SQLDMO,
         SharedDB,
         PKDLLDataMethod,
@@ -29,5 +26,11 @@ namespace WeltaRia
         Direct = PKDLLDataMethod,
         Messaging = Disabled + 1,
         XML,
+        // The grille pieces' names (140's GetGrilleApp, GetWindowGrilleApps, GetWindowGrillePatterns) for the two
+        // methods the data access chooses (DeterminePKVersionAccess): the database tables, or the data injected into the
+        // PK DLL (its Injected.bin, else the object's own database set-up).
+        Database = PKDLLDataMethod,
+        Injected = PKGeneratedQAMethod,
+        InjectedWithDatabaseFallback = PKGeneratedQAMethod,
     }
 }

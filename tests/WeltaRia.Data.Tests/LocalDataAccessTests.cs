@@ -198,14 +198,32 @@ public class LocalDataAccessTests : IDisposable
         }
     }
 
+    [Fact]
+    public void AGrilleAppIsReadFromTheDatabaseTablesOfAVersionThatReadsItsData()
+    {
+        Execute("CREATE TABLE GrilleApp (GAI int, DisplayName text, BarThickness real, ExteriorOffset real, InteriorOffset real, InternalOffset real, LightSpeedOffsetHead real, LightSpeedOffsetSide real, MinDistance real, TDL int, Moniker text, GrilleAppOrder int)",
+                "INSERT INTO GrilleApp VALUES (5, 'Colonial', 0.75, 0, 0, 0, 0, 0, 1, 0, 'GA5', 1)",
+                "CREATE TABLE GrilleAppToQuestion (GAI int, QuestionID text)",
+                "CREATE TABLE GrilleAppQuestion (QuestionID text, QuestionType int, uomConversion int, DisplayName text, Visible int, BackendName text, QuestionOrder int)");
+        using (LocalDataAccess data = Open())
+        {
+            // The data access of a version without Inject.dat reads its PK data from the database (PKDLLDataMethod).
+            AGrilleApp grilleApp = Assert.IsAssignableFrom<AGrilleApp>(data.GetGrilleApp(5));
+
+            Assert.Equal("Colonial", grilleApp.DisplayName);
+            Assert.Equal(0.75f, grilleApp.BarThickness);
+            Assert.Empty(grilleApp.Questions);
+        }
+    }
+
     private class Pricing : AVSAPKLibrary { }
 
-    /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class.</summary>
+    /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class, the generic grille application and library.</summary>
     private class ClassFactory : IASIClassFactory
     {
-        public object GetObject(string Type, string ID, string Moniker, int BrandID) { return Type == "windowset" ? new Windowset() : Type == "pklibrary" ? new Pricing() : (object)null; }
+        public object GetObject(string Type, string ID, string Moniker, int BrandID) { return Type == "windowset" ? new Windowset() : Type == "pklibrary" ? new Pricing() : Type == "grilleapp" ? new clsGrilleApp() : (object)null; }
         public object GetObject(string Type, string ID, int BrandID) { return null; }
         public object GetObject(string Type, int BrandID, out Exception FailedException) { FailedException = null; return null; }
-        public object GetObject(string Type, int BrandID) { return null; }
+        public object GetObject(string Type, int BrandID) { return Type == "library" ? new VSALibrary() : null; }
     }
 }
