@@ -216,6 +216,30 @@ public class LocalDataAccessTests : IDisposable
         }
     }
 
+    [Fact]
+    public void AWindowSetsLimitationsAreItsSeriesAndTheWildcardRowsForItsUserType()
+    {
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.ZaldetiaSchemaV5_0_443_11,
+                "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
+                "CREATE TABLE Limitations (ID int, BackendName text, LimitationType int, UserType int)",
+                "CREATE TABLE LimitationValues (ID int, LimitationID int, SeriesID int, ShapeID int, ProductTypeID int, BaseProductTypeID int, ProductConfigurationID int, LimitationValue text)",
+                "INSERT INTO Limitations VALUES (1, 'Max Frame Width', 0, 1)",
+                "INSERT INTO Limitations VALUES (2, 'Min Frame Width', 0, 1)",
+                "INSERT INTO Limitations VALUES (3, 'Max Frame Height', 0, 0)",
+                "INSERT INTO LimitationValues VALUES (10, 1, 12, 0, 0, 0, 0, '96')",
+                "INSERT INTO LimitationValues VALUES (11, 1, 13, 0, 0, 0, 0, '80')",
+                "INSERT INTO LimitationValues VALUES (12, 2, 0, 0, 3, 0, 0, '12')",
+                "INSERT INTO LimitationValues VALUES (13, 2, 0, 0, 4, 0, 0, '14')",
+                "INSERT INTO LimitationValues VALUES (14, 3, 12, 0, 0, 0, 0, '70')");
+        using (LocalDataAccess data = Open())
+        {
+            // The configurator's call for a window set of series 12 and product type 3, as an internal user.
+            LimitationValueList values = data.GetLimitationValues(12, (ProductTypes)3, (WindowTypes)2, (ProductTypes)5, (ProductConfigurations)1, true);
+
+            Assert.Equal(new[] { "Max Frame Width=96", "Min Frame Width=12" }, values.ConvertAll(v => v.BackendName + "=" + v.Value).ToArray());
+        }
+    }
+
     private class Pricing : AVSAPKLibrary { }
 
     /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class, the generic grille application and library.</summary>
