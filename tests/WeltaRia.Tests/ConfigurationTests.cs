@@ -63,6 +63,30 @@ public class ConfigurationTests : IDisposable
     }
 
     [Fact]
+    public void AReferenceBrandsFilesOverlayACopyOfTheLoadedBrandsSettings()
+    {
+        // The data access's configuration for a reference brand (GetReferenceBrandDA): the main brand's, then the reference brand's folder.
+        Directory.CreateDirectory(Path.Combine(m_sDir, "MainPK"));
+        Directory.CreateDirectory(Path.Combine(m_sDir, "Acme"));
+        new Encryption().Encrypt("<configurator><config /></configurator>", Path.Combine(m_sDir, "configurator.config.enc"));
+        File.WriteAllText(Path.Combine(m_sDir, "configuratorIP.config"), "<configurator><config /></configurator>");
+        new Encryption().Encrypt("<configurator><config HideCustomItemButton=\"true\" /></configurator>", Path.Combine(m_sDir, "MainPK", "configurator.config.enc"));
+        new Encryption().Encrypt("<configurator><config HideCustomItemButton=\"false\" /></configurator>", Path.Combine(m_sDir, "Acme", "configurator.config.enc"));
+        ParadigmPlusAppConfig config = new ParadigmPlusAppConfig(string.Empty, m_sDir);
+        config.Brands = new TormeVex.Brands.BrandList { new TormeVex.Brands.Brand { BrandID = 7, BackendName = "Acme" } };
+        config.LoadConfigurationFile(0);
+
+        ParadigmPlusAppConfig reference = new ParadigmPlusAppConfig(config, 7);
+
+        Assert.False(reference.HideCustomItemButton);
+        Assert.Equal(7, reference.LoadedBrandID);
+        Assert.True(config.HideCustomItemButton);
+        // Reloading the main brand applies the reference brand after it again.
+        reference.LoadConfigurationFile(0);
+        Assert.False(reference.HideCustomItemButton);
+    }
+
+    [Fact]
     public void SQLiteBufferSettingsReadAttributesAndKeepDefaults()
     {
         XmlDocument doc = new XmlDocument();
