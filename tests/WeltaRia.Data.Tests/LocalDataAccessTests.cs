@@ -158,12 +158,96 @@ public class LocalDataAccessTests : IDisposable
             DateTime.Today, null, new CentralizedProductFilterRuleSet(), WebConfiguratorContext.Unknown));
     }
 
-    /// <summary>The class factory the program hands in: here the generic window set for every moniker.</summary>
+    [Fact]
+    public void ThePKCacheHoldsThePKLibraryClassesTheFactoryListedAndServesThem()
+    {
+        using (LocalDataAccess data = Open())
+        {
+            // The class factory's cache pass lists the PK library's classes with no object yet.
+            PKDataCache cache = new PKDataCache(PKCacheLogLevels.None);
+            PKLibraryCacheInfoList classes = new PKLibraryCacheInfoList(typeof(Pricing).Assembly);
+            classes.Add("Pricing", new PKLibraryCacheInfo(null, typeof(Pricing).Assembly, 0, 3, "Pricing", data.CurrentBrandID));
+            cache.BrandCache.Add(data.CurrentBrandID, new PKCachedData());
+            cache.BrandCache[data.CurrentBrandID].PKLibraryCacheClass.Add(3, classes);
+            PKDLLInfoByVersionList dlls = new PKDLLInfoByVersionList { new PKDLLInfoByVersion { PKDLLType = PKDLLTypes.PKLibrary, ID = 3, BrandID = data.CurrentBrandID, BaseDLLName = "PK3.dll" } };
+
+            data.GeneratePKCache(cache, new System.Collections.Generic.List<PKDLLTypes>(), dlls, new System.Collections.Generic.List<int>());
+            data.PKDataCache = cache;
+
+            AVSAPKLibrary cached = Assert.IsType<Pricing>(classes["Pricing"].PKLibrary);
+            Assert.Same(cached, data.GetPKLibrary(3, "Pricing"));
+        }
+    }
+
+    [Fact]
+    public void ADimensionalPriceLookupWithTheDefaultRoundingTriesTheExactSizeThenRoundsTheWidthFirst()
+    {
+        Execute("CREATE TABLE dimpricing (pricecode text, groupid text, width real, height real, price real)",
+                "INSERT INTO dimpricing VALUES ('Casement', '0', 30, 39, 100)",
+                "INSERT INTO dimpricing VALUES ('Casement', '0', 29, 40, 200)",
+                "INSERT INTO dimpricing VALUES ('Casement', '0', 29, 39, 300)");
+        using (LocalDataAccess data = Open())
+        {
+            // The PK library's call: price table, group, size, return code, price book.
+            PricingReturnCodes code = PricingReturnCodes.NOTFOUND;
+            Assert.Equal(300f, data.LookupPricingDim("Casement", "0", 29f, 39f, ref code, 0));
+            Assert.Equal(PricingReturnCodes.DontRound, code);
+            Execute("DELETE FROM dimpricing WHERE price = 300");
+            Assert.Equal(100f, data.LookupPricingDim("Casement", "0", 29f, 39f, ref code, 0));
+            Assert.Equal(PricingReturnCodes.RoundWidth, code);
+        }
+    }
+
+    [Fact]
+    public void AGrilleAppIsReadFromTheDatabaseTablesOfAVersionThatReadsItsData()
+    {
+        Execute("CREATE TABLE GrilleApp (GAI int, DisplayName text, BarThickness real, ExteriorOffset real, InteriorOffset real, InternalOffset real, LightSpeedOffsetHead real, LightSpeedOffsetSide real, MinDistance real, TDL int, Moniker text, GrilleAppOrder int)",
+                "INSERT INTO GrilleApp VALUES (5, 'Colonial', 0.75, 0, 0, 0, 0, 0, 1, 0, 'GA5', 1)",
+                "CREATE TABLE GrilleAppToQuestion (GAI int, QuestionID text)",
+                "CREATE TABLE GrilleAppQuestion (QuestionID text, QuestionType int, uomConversion int, DisplayName text, Visible int, BackendName text, QuestionOrder int)");
+        using (LocalDataAccess data = Open())
+        {
+            // The data access of a version without Inject.dat reads its PK data from the database (PKDLLDataMethod).
+            AGrilleApp grilleApp = Assert.IsAssignableFrom<AGrilleApp>(data.GetGrilleApp(5));
+
+            Assert.Equal("Colonial", grilleApp.DisplayName);
+            Assert.Equal(0.75f, grilleApp.BarThickness);
+            Assert.Empty(grilleApp.Questions);
+        }
+    }
+
+    [Fact]
+    public void AWindowSetsLimitationsAreItsSeriesAndTheWildcardRowsForItsUserType()
+    {
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.ZaldetiaSchemaV5_0_443_11,
+                "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
+                "CREATE TABLE Limitations (ID int, BackendName text, LimitationType int, UserType int)",
+                "CREATE TABLE LimitationValues (ID int, LimitationID int, SeriesID int, ShapeID int, ProductTypeID int, BaseProductTypeID int, ProductConfigurationID int, LimitationValue text)",
+                "INSERT INTO Limitations VALUES (1, 'Max Frame Width', 0, 1)",
+                "INSERT INTO Limitations VALUES (2, 'Min Frame Width', 0, 1)",
+                "INSERT INTO Limitations VALUES (3, 'Max Frame Height', 0, 0)",
+                "INSERT INTO LimitationValues VALUES (10, 1, 12, 0, 0, 0, 0, '96')",
+                "INSERT INTO LimitationValues VALUES (11, 1, 13, 0, 0, 0, 0, '80')",
+                "INSERT INTO LimitationValues VALUES (12, 2, 0, 0, 3, 0, 0, '12')",
+                "INSERT INTO LimitationValues VALUES (13, 2, 0, 0, 4, 0, 0, '14')",
+                "INSERT INTO LimitationValues VALUES (14, 3, 12, 0, 0, 0, 0, '70')");
+        using (LocalDataAccess data = Open())
+        {
+            // The configurator's call for a window set of series 12 and product type 3, as an internal user.
+            LimitationValueList values = data.GetLimitationValues(12, (ProductTypes)3, (WindowTypes)2, (ProductTypes)5, (ProductConfigurations)1, true);
+
+            Assert.Equal(new[] { "Max Frame Width=96", "Min Frame Width=12" }, values.ConvertAll(v => v.BackendName + "=" + v.Value).ToArray());
+        }
+    }
+
+    private class Pricing : AVSAPKLibrary { }
+
+    /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class, the generic grille application and library.</summary>
     private class ClassFactory : IASIClassFactory
     {
-        public object GetObject(string Type, string ID, string Moniker, int BrandID) { return Type == "windowset" ? new Windowset() : null; }
+        public object GetObject(string Type, string ID, string Moniker, int BrandID) { return Type == "windowset" ? new Windowset() : Type == "pklibrary" ? new Pricing() : Type == "grilleapp" ? new clsGrilleApp() : (object)null; }
         public object GetObject(string Type, string ID, int BrandID) { return null; }
         public object GetObject(string Type, int BrandID, out Exception FailedException) { FailedException = null; return null; }
-        public object GetObject(string Type, int BrandID) { return null; }
+        public object GetObject(string Type, int BrandID) { return Type == "library" ? new VSALibrary() : null; }
     }
 }
