@@ -67,13 +67,15 @@ Partial Public MustInherit Class RectangleBasePattern
         DiamondNumberOfTouches
         Side
         BarNumberAsNumberOfGrilleDivisions
-        SkewedMatch
-        Inner
-        Outer
         Diamond
         High
         Wide
         OutsideDimension
+        ' The lite count's names of the references the layout reads by number: lites counted as they are,
+        ' one more than the bars, and the diamond's touches.
+        Inner = Daylight_Opening
+        Outer = Number_Of_Bars
+        SkewedMatch = DiamondNumberOfTouches
     End Enum
 
     Public Enum VerticalAlignmentOptions

@@ -310,6 +310,25 @@ Public Class RectanglePatternTests
     End Sub
 
     <Fact>
+    Public Sub SpacesTwoBarsEachWayForEqualDaylightsAndCountsTheNineLitesTheyMake()
+        Dim pattern = LoadPattern("1325", 36, 48)
+        For Each name In {"Number Wide", "Number High"}
+            Dim question = pattern.glass(0).Questions(name)
+            Dim original = question.Clone()
+            question.SetCurrentAnswerAndAnsweredBy(question.Answers("3"))
+            pattern.QuestionChangeLogic(question, original)
+        Next
+        pattern.ApplyLayout()
+
+        ' Three daylights each way between bars of 3/4: (36 - 1.5) / 3 = 11.5 wide, (48 - 1.5) / 3 = 15.5 high.
+        Assert.Equal({11.875F, 24.125F}, pattern.GrilleBars.Where(Function(b) Math.Abs(b.DrawStartX - b.DrawEndX) < 0.001).Select(Function(b) CSng(Math.Round(b.DrawStartX, 3))).OrderBy(Function(x) x))
+        Assert.Equal({15.875F, 32.125F}, pattern.GrilleBars.Where(Function(b) Math.Abs(b.DrawStartY - b.DrawEndY) < 0.001).Select(Function(b) CSng(Math.Round(b.DrawStartY, 3))).OrderBy(Function(y) y))
+        ' The lite count the brand's pricing reads: three by three (it counted the answers plus one each way, 16).
+        Assert.Equal(9.0F, pattern.glass(0).Questions("Number of Lites").CurrentFloatValue)
+        Assert.Equal(9.0F, pattern.glass(0).Questions("Number of Rectangle Lites").CurrentFloatValue)
+    End Sub
+
+    <Fact>
     Public Sub LaysNoBarsOverAGlassOfNegativeSize()
         Dim pattern = LoadPattern("1325", 20, 30)
         pattern.glass(0).DOWidth = -1
