@@ -32,9 +32,16 @@ namespace WeltaRia
             question.CurrentStringValue = value;
         }
 
+        /// <summary>A picked answer, also as the question's text and, when it names a number, its value (the counts a layout reads).</summary>
         public void TrackQuestionChange(Question question, Answer answer)
         {
-            question.CurrentAnswer = answer;
+            question.SetCurrentAnswerAndAnsweredBy(answer, question.AnsweredBy);
+        }
+
+        /// <summary>The same, as the configurator answers a pattern's question (019, 172), recording who answered.</summary>
+        public override void TrackQuestionChange(Question question, Answer answer, AnsweredBy answeredBy = AnsweredBy.Code)
+        {
+            question.SetCurrentAnswerAndAnsweredBy(answer, answeredBy);
         }
 
         public string Moniker { get; set; }

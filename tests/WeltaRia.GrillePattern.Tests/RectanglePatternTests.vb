@@ -329,6 +329,25 @@ Public Class RectanglePatternTests
     End Sub
 
     <Fact>
+    Public Sub LaysTheCountTheWizardPicks()
+        Dim pattern = LoadPattern("1325", 36, 48)
+        Dim numberWide = pattern.glass(0).Questions("Number Wide")
+
+        ' As the grille wizard (124) answers a pattern's pick list on a pane, then lays the pattern out again.
+        pattern.TrackQuestionChange(numberWide, numberWide.Answers("3"))
+        pattern.ApplyLayout()
+
+        Assert.Equal(2, pattern.GrilleBars.Cast(Of GrilleBar).Count(Function(b) Math.Abs(b.DrawStartX - b.DrawEndX) < 0.001))
+
+        ' And as the configurator answers it (019's answer applier, 172's first unanswered), recording who answered.
+        pattern.TrackQuestionChange(numberWide, numberWide.Answers("1"), TormeVex.AnsweredBy.User)
+        pattern.ApplyLayout()
+
+        Assert.Equal(0, pattern.GrilleBars.Cast(Of GrilleBar).Count(Function(b) Math.Abs(b.DrawStartX - b.DrawEndX) < 0.001))
+        Assert.Equal(TormeVex.AnsweredBy.User, numberWide.AnsweredBy)
+    End Sub
+
+    <Fact>
     Public Sub LaysNoBarsOverAGlassOfNegativeSize()
         Dim pattern = LoadPattern("1325", 20, 30)
         pattern.glass(0).DOWidth = -1
