@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using TormeVex.NameValue;
 using TormeVex.Quotation;
 using Xunit;
@@ -101,6 +102,53 @@ namespace TormeVex.Tests
 
             Assert.True(status == Scheduling.PurchasedPartStatusEnum.Cancelled);
             Assert.Equal(("Canceled", 9), (status.ToString(), (int)Scheduling.PurchasedPartStatusEnum.Closed));
+        }
+
+        [Fact]
+        public void ServiceOrders_016sLatestPKRepricingTakesTheServiceOrderType()
+        {
+            // 016 re-prices a service order's line on the latest PK when the quote's type is Service; 166 makes ServiceOrder.
+            Assert.True(ChildQuoteTypes.ServiceOrder == ChildQuoteTypes.Service);
+            Assert.Equal(("ServiceOrder", 11), (ChildQuoteTypes.ServiceOrder.ToString(), (int)ChildQuoteTypes.ServiceOrderWithOpenQuantities));
+        }
+
+        [Fact]
+        public void Renumbering_ALineInsertedAtALockedNumberKeepsIt()
+        {
+            // As 293's incremental insert: a new line between 3 and the locked 6 takes 4, locked, then the quote is renumbered.
+            clsQuotation quote = new clsQuotation();
+            foreach (int number in new[] { 1, 2, 3, 6 })
+                quote.LineItemMasters.Add(new clsLineItemMaster(number) { NumberLocked = number == 6 });
+
+            quote.InsertLineItemMaster(new clsLineItemMaster(4) { NumberLocked = true }, 3);
+            quote.ResetLineItemMasterNumber();
+
+            Assert.Equal(new[] { 1, 2, 3, 4, 6 }, quote.LineItemMasters.Cast<clsLineItemMaster>().Select(line => line.Number));
+        }
+
+        [Fact]
+        public void LineSerialization_KeepsTheLinesPKVersionAndBrand()
+        {
+            // 016's transformation release check on an edit reads both from a line read back from the local store.
+            clsLineItemMaster line = new clsLineItemMaster(1) { ProductKnowledgeVer = 101, BrandID = 3 };
+            clsLineItemMaster read = new clsLineItemMaster();
+            read.LoadSerialization(line.GetSerialization());
+
+            Assert.Equal((101, 3), (read.ProductKnowledgeVer, read.BrandID));
+        }
+
+        [Fact]
+        public void AlternateCopy_RemovesTheSpecialOrderApprovalAndBOMAsAskedAndKeepsThePrices()
+        {
+            // As 071's alternate calls it: (remove the approval, the PK sets special order prices, changed attributes, remove the BOM).
+            clsQuotation quote = new clsQuotation();
+            quote.LineItemMasters.Add(new clsLineItemMaster(1) { IsLocked = true });
+            clsLineItem line = new clsLineItem { IsLocked = true, SpecialOrderApproval = true, SpecialOrderBOM = "<bom />", CustomerPrice = 50 };
+            quote.LineItemMasters[0].LineItems.Add(line);
+
+            quote.ResetLIMFieldsForCopy(true, false, false, true);
+
+            Assert.Equal((false, false, false, (string)null, 50.0), (quote.LineItemMasters[0].IsLocked, line.IsLocked, line.SpecialOrderApproval, line.SpecialOrderBOM, line.CustomerPrice));
         }
 
         [Fact]

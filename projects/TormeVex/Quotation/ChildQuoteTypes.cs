@@ -12,8 +12,10 @@ namespace TormeVex.Quotation
         CreditMemo,
         OPTION_QUOTE,
         FieldService,
-        Service,
-        ServiceOrder,
+        // 016 takes a service order as ServiceOrder and, re-pricing its line on the latest PK, as Service:
+        // one type (the other values keep theirs; in this order Mono prints ServiceOrder).
+        ServiceOrder = FieldService + 2,
+        Service = FieldService + 2,
         ServiceOrderWithOpenQuantities,
         Rush,
         None,

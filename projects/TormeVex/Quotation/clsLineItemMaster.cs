@@ -135,6 +135,8 @@ namespace TormeVex.Quotation
             master.SetAttribute("HashCodeNoLineNumbers", HashCodeNoLineNumbers ?? string.Empty);
             master.SetAttribute("HashCodeLineItemNumbers", HashCodeLineItemNumbers ?? string.Empty);
             master.SetAttribute("PKVersionNumber", XmlConvert.ToString(PKVersionNumber));
+            master.SetAttribute("ProductKnowledgeVer", XmlConvert.ToString(ProductKnowledgeVer));
+            master.SetAttribute("BrandID", XmlConvert.ToString(BrandID));
             WriteDrawing(master, SerializedDrawingPrimes);
             foreach (string drawing in DrawingFileNames)
             {
@@ -241,6 +243,8 @@ namespace TormeVex.Quotation
             HashCodeNoLineNumbers = master.GetAttribute("HashCodeNoLineNumbers");
             HashCodeLineItemNumbers = master.GetAttribute("HashCodeLineItemNumbers");
             PKVersionNumber = XmlConvert.ToInt32(master.GetAttribute("PKVersionNumber"));
+            ProductKnowledgeVer = XmlConvert.ToInt32(master.GetAttribute("ProductKnowledgeVer"));
+            BrandID = XmlConvert.ToInt32(master.GetAttribute("BrandID"));
             SerializedDrawingPrimes = ReadDrawing(master);
             LineItems.Clear();
             DrawingFileNames.Clear();

@@ -45,19 +45,22 @@ namespace TormeVex.Quotation
             return child;
         }
 
-        /// <summary>Prepares copied lines to be saved as new ones: their locks cleared, their prices zeroed when asked.</summary>
-        public void ResetLIMFieldsForCopy(bool resetPrices, bool resetLocks, bool deepClone, bool keepNumbers)
+        /// <summary>
+        /// Prepares copied lines to be saved as new ones: their locks cleared, their special order approval
+        /// and special order BOM removed when asked (071's alternate and 166's service order pass these).
+        /// </summary>
+        public void ResetLIMFieldsForCopy(bool removeSpecialOrderApproval, bool pkSetsSpecialOrderPrice, bool deepClone, bool removeBOM)
         {
             foreach (clsLineItemMaster master in LineItemMasters)
             {
-                if (resetLocks)
-                    master.IsLocked = false;
+                master.IsLocked = false;
                 foreach (clsLineItem line in master.GetAllLineItems())
                 {
-                    if (resetLocks)
-                        line.IsLocked = false;
-                    if (resetPrices)
-                        line.ListPrice = line.DealerPrice = line.CustomerPrice = 0;
+                    line.IsLocked = false;
+                    if (removeSpecialOrderApproval)
+                        line.SpecialOrderApproval = false;
+                    if (removeBOM)
+                        line.SpecialOrderBOM = null;
                 }
             }
         }

@@ -21,11 +21,20 @@ namespace TormeVex.Quotation
             }
         }
 
-        /// <summary>Numbers the lines 1, 2, 3... in their order.</summary>
+        /// <summary>
+        /// Numbers the lines in their order, each one after the line before it; a line whose number is
+        /// locked (293's incremental insert, 240's conversion) keeps its number, and those after it follow on.
+        /// </summary>
         public void ResetLineItemMasterNumber()
         {
-            for (int i = 0; i < LineItemMasters.Count; i++)
-                LineItemMasters[i].Number = i + 1;
+            int number = 0;
+            foreach (clsLineItemMaster line in LineItemMasters)
+            {
+                if (line.NumberLocked)
+                    number = line.Number;
+                else
+                    line.Number = ++number;
+            }
         }
 
         /// <summary>Puts the line at the index (at the end when the index is past it).</summary>
