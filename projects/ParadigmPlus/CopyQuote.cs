@@ -61,11 +61,11 @@ namespace ZALDETIA.QuoteManagement.CopyQuote
             return copy;
         }
 
-        /// <summary>Once the copy is named: its lines are readied to be saved as new ones (locks cleared; prices zeroed when the special order approval goes).</summary>
+        /// <summary>Once the copy is named: its lines are readied to be saved as new ones (locks cleared; the special order approval and BOM removed when asked, prices kept).</summary>
         public static void ProcessCopyAfterNewQuoteForm(clsQuotation oldQuote, clsQuotation newQuote, clsApplicationObject appObject, bool removeSpecialOrderApproval,
             bool resetSpecialOrderBOM, bool useExactComponentMasters, AProgrammingPoints programmingPoints)
         {
-            newQuote.ResetLIMFieldsForCopy(removeSpecialOrderApproval, true, true, true);
+            newQuote.ResetLIMFieldsForCopy(removeSpecialOrderApproval, true, true, resetSpecialOrderBOM);
         }
 
         /// <summary>After the lines are updated: the copy is priced at the customer discount, its extra pricing copied, then the programming points' AfterQuoteCopy decides.</summary>

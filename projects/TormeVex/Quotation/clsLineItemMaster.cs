@@ -243,8 +243,10 @@ namespace TormeVex.Quotation
             HashCodeNoLineNumbers = master.GetAttribute("HashCodeNoLineNumbers");
             HashCodeLineItemNumbers = master.GetAttribute("HashCodeLineItemNumbers");
             PKVersionNumber = XmlConvert.ToInt32(master.GetAttribute("PKVersionNumber"));
-            ProductKnowledgeVer = XmlConvert.ToInt32(master.GetAttribute("ProductKnowledgeVer"));
-            BrandID = XmlConvert.ToInt32(master.GetAttribute("BrandID"));
+            if (master.HasAttribute("ProductKnowledgeVer"))
+                ProductKnowledgeVer = XmlConvert.ToInt32(master.GetAttribute("ProductKnowledgeVer"));
+            if (master.HasAttribute("BrandID"))
+                BrandID = XmlConvert.ToInt32(master.GetAttribute("BrandID"));
             SerializedDrawingPrimes = ReadDrawing(master);
             LineItems.Clear();
             DrawingFileNames.Clear();
