@@ -755,10 +755,10 @@ namespace ZALDETIA.StockUnitManagement
                 }
                 else
                 {
-                    // The configuration counts as changed only when both the check digit and the
-                    // hash code differ.
+                    // The configuration counts as changed when the check digit or the hash code
+                    // differs, as the saves compare the pair.
                     UnitConfigDiffers = Version1.MasterSKU.UnitConfigHashCodeCheckDigit != Version2.MasterSKU.UnitConfigHashCodeCheckDigit;
-                    UnitConfigDiffers &= Version1.MasterSKU.UnitConfigHashCode != Version2.MasterSKU.UnitConfigHashCode;
+                    UnitConfigDiffers |= Version1.MasterSKU.UnitConfigHashCode != Version2.MasterSKU.UnitConfigHashCode;
 
                     if (UnitConfigDiffers)
                         SBSummary.AppendLine("Changed");
