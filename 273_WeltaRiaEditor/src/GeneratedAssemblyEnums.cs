@@ -81,15 +81,16 @@ namespace WeltaRiaEditor
         PerSash,
         None,
         // 278, 271, 239: members of another version
-        Common,
-        StandardMull,
         SumOfItems,
         SumOfItemsOrMsrp,
         MiscItem,
         Glass = PerGlass,
         IntermediateRail = PerIntermediateRail,
         IntermediateStile = PerIntermediateStile,
-        Mull = PerMull,
+        // 271's script generator: the wrapping-level (common) mods, the standard (per) mull and the continuous mull.
+        Common = PerWrapping,
+        StandardMull = PerMull,
+        Mull = PerContinuousMull,
         Rail = PerRail,
         Sash = PerSash,
         Slab = PerSlab,
@@ -899,7 +900,7 @@ namespace WeltaRiaEditor
         None = NotSpecified,
         Polygonal = PolygonNotRectangle,
         // 278, 271, 239: members of another version
-        NonRectangular,
+        NonRectangular = PolygonNotRectangle,
         NotSet = NotSpecified,
     }
     

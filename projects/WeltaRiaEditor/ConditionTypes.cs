@@ -1,5 +1,6 @@
 namespace WeltaRiaEditor
 {
+    // The descriptors give the operator the script generator writes (VB, C#) for a comparison.
     public enum ConditionTypes
     {
         ActionCodeCondition,
@@ -26,13 +27,15 @@ namespace WeltaRiaEditor
         DoesNotConvert,
         DontSearch,
         Empty,
+        [ConditionTypeDescriptor("=", "==")]
         Equal,
+        [ConditionTypeDescriptor("=", "=")]
         Equals,
-        ExcludeNotZero,
-        ExcludeZero,
         Greater,
         GreaterEqual,
+        [ConditionTypeDescriptor(">", ">")]
         GreaterThan,
+        [ConditionTypeDescriptor(">=", ">=")]
         GreaterThanOrEqual,
         ID,
         Is,
@@ -40,11 +43,14 @@ namespace WeltaRiaEditor
         IsNot,
         Less,
         LessEqual,
+        [ConditionTypeDescriptor("<", "<")]
         LessThan,
+        [ConditionTypeDescriptor("<=", "<=")]
         LessThanOrEqual,
         Like,
         LikeCondition,
         LookRowCondition,
+        [ConditionTypeDescriptor("Mod", "%")]
         Modulus,
         MullLengthCondition,
         MullOptionCondition,
@@ -55,10 +61,17 @@ namespace WeltaRiaEditor
         None,
         Not,
         NotEmpty,
+        [ConditionTypeDescriptor("<>", "!=")]
         NotEqual,
         NotLike,
         NotLikeCondition,
+        [ConditionTypeDescriptor("Mod", "%")]
         NotModulus,
+        // The script generator's names (271) for a divisibility test: it writes "x Mod n = 0" and "x Mod n <> 0".
+        [ConditionTypeDescriptor("Mod", "%")]
+        ExcludeZero = Modulus,
+        [ConditionTypeDescriptor("Mod", "%")]
+        ExcludeNotZero = NotModulus,
         NotSpecified,
         PKClientGroupingCondition,
         ParentCultureCondition,

@@ -1,0 +1,67 @@
+using System.Reflection;
+using Xunit;
+
+namespace WeltaRiaEditor.PKScriptGenerator.Tests
+{
+    /// <summary>A rule's comparison (its condition type) written into the generated window filter, compiled and run.</summary>
+    public class ConditionOperatorTests
+    {
+        /// <summary>The window filter rule, script, compile and units of <see cref="ScriptGeneratorTests"/>.</summary>
+        private static T Call<T>(string name, params object[] args)
+        {
+            return (T)typeof(ScriptGeneratorTests).GetMethod(name, BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, args);
+        }
+
+        private static bool ColonialShown(WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering filter, WeltaRia.AWindow unit)
+        {
+            filter.WindowQuestionFiltering(unit);
+            return unit.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible;
+        }
+
+        private static WeltaRia.AWindow UnitOfWidth(float width)
+        {
+            var unit = Call<WeltaRia.AWindow>("Unit", "White");
+            unit.QuestionGroups["Options"].Questions.Add(new WeltaRia.Question { BackendName = "Width", CurrentFloatValue = width });
+            return unit;
+        }
+
+        [Fact]
+        public void ANotEqualRuleHidesItsAnswerWhereTheAnswerDiffers()
+        {
+            var rule = Call<RuleDefinition>("HideColonialWhereWhite");
+            rule.ConditionInformation.ConditionTypes.SourceQuestionCondition = ConditionTypes.NotEqual;
+
+            var filter = Call<WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering>("CompiledFilter", Call<string>("WindowFilterScript", rule));
+
+            Assert.True(ColonialShown(filter, Call<WeltaRia.AWindow>("Unit", "White")));
+            Assert.False(ColonialShown(filter, Call<WeltaRia.AWindow>("Unit", "Bronze")));
+        }
+
+        [Fact]
+        public void AGreaterThanRuleHidesItsAnswerWhereANumericAnswerIsGreater()
+        {
+            var rule = Call<RuleDefinition>("HideColonialWhereWhite");
+            rule.ConditionInformation.Source.QuestionName = "Width";
+            rule.ConditionInformation.Source.QuestionConditionType = QuestionConditionTypes.FreeNumeric;
+            rule.ConditionInformation.Source.AnswerValue = "10";
+            rule.ConditionInformation.ConditionTypes.SourceQuestionCondition = ConditionTypes.GreaterThan;
+            var filter = Call<WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering>("CompiledFilter", Call<string>("WindowFilterScript", rule));
+
+            Assert.True(ColonialShown(filter, UnitOfWidth(10f)));
+            Assert.False(ColonialShown(filter, UnitOfWidth(12f)));
+        }
+
+        [Fact]
+        public void ANonRectanglePolygonRuleDoesNotHoldOnARectangle()
+        {
+            var rule = Call<RuleDefinition>("HideColonialWhereWhite");
+            rule.ConditionInformation.ShapeGroup = ShapeGroups.PolygonNotRectangle;
+            rule.ConditionInformation.ConditionTypes.ShapeGroupCondition = ConditionTypes.Equal;
+            var filter = Call<WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering>("CompiledFilter", Call<string>("WindowFilterScript", rule));
+
+            var rectangle = Call<WeltaRia.AWindow>("Unit", "White");
+            rectangle.Shape = WeltaRia.WindowTypes.Rectangle;
+            Assert.True(ColonialShown(filter, rectangle));
+        }
+    }
+}
