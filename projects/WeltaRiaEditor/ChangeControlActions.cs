@@ -2,21 +2,22 @@ namespace WeltaRiaEditor
 {
     public enum ChangeControlActions
     {
-        Add,
-        AddNew,
-        Added,
         Alter,
         Create,
         Delete,
-        Deleted,
-        Edit,
-        Insert,
-        Modified,
-        Modify,
-        Remove,
-        Removed,
-        Saved,
-        Update,
-        UpdateExisting
+        // The names other callers (239, 015, 273's RuleLookup) log under: PKChangeControl reads Create, Alter and Delete.
+        Add = Create,
+        AddNew = Create,
+        Added = Create,
+        Insert = Create,
+        Edit = Alter,
+        Modified = Alter,
+        Modify = Alter,
+        Saved = Alter,
+        Update = Alter,
+        UpdateExisting = Alter,
+        Deleted = Delete,
+        Remove = Delete,
+        Removed = Delete
     }
 }
