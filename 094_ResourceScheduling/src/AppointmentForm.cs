@@ -78,6 +78,7 @@ namespace ResourceScheduling
 
             this.m_oResourceGroup = oGroup;
             this.m_CanBackDateAppointment = CanBackDateAppointment;
+            this.m_bCanApptExceedMaxTime = canApptExceedMax;
 
             this.m_oDataAccess = dataAccess;
 

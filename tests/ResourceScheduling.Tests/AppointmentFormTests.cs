@@ -31,11 +31,11 @@ namespace ResourceScheduling.Tests
         }
 
         private AppointmentForm Open(AppointmentObject appt, ResourceSchedulingConfiguration config, bool canCancel = false, ResourceGroup group = null,
-                                     OnlyUsers points = null, ZALDETIA.IDataAccess.IDataAccess quotes = null)
+                                     OnlyUsers points = null, ZALDETIA.IDataAccess.IDataAccess quotes = null, bool canExceedMax = false)
         {
             form = new AppointmentForm();
             form.Initialize(data, config, appt, new List<ContactObject> { ann, bob }, new List<ContactObject> { ann }, Tomorrow.AddHours(10), Tomorrow.AddHours(11),
-                            group ?? new ResourceGroup(), user, false, canCancel, false, quotes, null, points ?? new OnlyUsers());
+                            group ?? new ResourceGroup(), user, false, canCancel, canExceedMax, quotes, null, points ?? new OnlyUsers());
             form.Show();
             return form;
         }
@@ -130,6 +130,16 @@ namespace ResourceScheduling.Tests
             Assert.Equal(new[] { warning }, Accept(f => DialogResult.Yes));
             Assert.Equal(DialogResult.OK, form.DialogResult);
             Assert.Equal(Tomorrow.AddHours(12), form.Appointment.EndTime);
+        }
+
+        [Fact]
+        public void AUserWhoMayExceedTheMaximumLengthIsOnlyWarned()
+        {
+            Open(null, new ResourceSchedulingConfiguration(), group: new ResourceGroup { MaxApptDuration = 30 }, canExceedMax: true);
+            Get<TextBox>("txtSubject").Text = "Measure";
+            Get<TextBox>("txtDetails").Text = "Kitchen";
+            Assert.Equal(new[] { "Appointments may last at most 30 minutes." + Environment.NewLine + "Continue anyway?" }, Accept(f => DialogResult.Yes));
+            Assert.Equal(DialogResult.OK, form.DialogResult);
         }
 
         [Fact]
