@@ -312,7 +312,7 @@ namespace TrackPointMaintenance
                     if (AvailableDate.Value.Date > ObsoleteDate.Value.Date)
                     {
                         blnResult = false;
-                        errorMessage = errorMessage + "The available date cannot be after the end manufacture date. ";
+                        errorMessage = errorMessage + "The available date cannot be after the obsolete date. ";
                     }
                 }
             }
@@ -927,7 +927,7 @@ namespace TrackPointMaintenance
                             sWhereFilter += " AND " + strIN;
                         }
                     }
-                    else
+                    else if (strNotIN == "IN")
                     {
                         // No item master matched, so a filter that is always false hides every row
                         // rather than leaving the grid unfiltered.
@@ -970,10 +970,9 @@ namespace TrackPointMaintenance
                             sWhereFilter += "AND " + strIN;
                         }
                     }
-                    else
+                    else if (strNotIN == "IN")
                     {
-                        // No item master on the selected side of the split, so every row is
-                        // hidden.
+                        // No active item master, so every row is hidden.
                         sWhereFilter = "1 = 0";
                     }
 

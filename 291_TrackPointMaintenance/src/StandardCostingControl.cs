@@ -198,7 +198,7 @@ namespace TrackPointMaintenance
                         else
                             sFilter += " AND " + sCodeFilter;
                     }
-                    else
+                    else if (sOperator == "IN")
                         sFilter = "1 = 0";
                 }
                 else
@@ -232,7 +232,7 @@ namespace TrackPointMaintenance
                         else
                             sFilter += " AND " + sCodeFilter;
                     }
-                    else
+                    else if (sOperator == "IN")
                         sFilter = "1 = 0";
                 }
 

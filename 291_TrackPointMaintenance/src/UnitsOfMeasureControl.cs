@@ -294,9 +294,9 @@ namespace TrackPointMaintenance
                         strFilters += " AND " + strItemMasterId;
                     }
                 }
-                else
+                else if (strNotIn == "IN")
                 {
-                    // No master IDs were collected, so nothing may be shown. "1 = 0" is a filter
+                    // No master matched, so nothing may be shown. "1 = 0" is a filter
                     // that matches no row, whereas a null filter would show every unit.
                     strFilters = "1 = 0";
                 }

@@ -171,8 +171,7 @@ namespace TrackPointMaintenance.Tests
             Assert.Equal(new object[] { "DOOR-1", "Door", "EA", "FT" }, part.ItemArray);
         }
 
-        [Fact]
-        public void ThePartsTabOffersTheDiscountCodesAndDiscountsOfThePartsDatabaseAsTheDataAccessLoadsThem()
+        private static DataSet PartsData()
         {
             DataSet ds = TrackPointData();
             ds.Tables["ItemMasters"].Columns.Add("IsDeleted", typeof(bool));
@@ -181,6 +180,13 @@ namespace TrackPointMaintenance.Tests
                     ds.Tables.Add("ParadigmPlusParts_" + table);
             foreach (string table in TrackPointMaintenanceDataAccess.PartDiscountTables)
                 ds.Tables.Add(table);
+            return ds;
+        }
+
+        [Fact]
+        public void ThePartsTabOffersTheDiscountCodesAndDiscountsOfThePartsDatabaseAsTheDataAccessLoadsThem()
+        {
+            DataSet ds = PartsData();
             ds.Tables["DiscountCodes"].Columns.Add("Name");
             ds.Tables["DiscountCodes"].Rows.Add("DC-10");
             ds.Tables["Discounts"].Columns.Add("DiscountName");
@@ -193,6 +199,57 @@ namespace TrackPointMaintenance.Tests
 
                 Assert.Equal(1, ((BindingSource)((DataGridViewComboBoxColumn)grid.Columns["cboDiscountCodeName"]).DataSource).Count);
                 Assert.Equal(1, ((BindingSource)((DataGridViewComboBoxColumn)grid.Columns["chDiscountName"]).DataSource).Count);
+            }
+        }
+
+        private static DataGridView Tab(Form form, UserControl control, Action initialize, string grid)
+        {
+            form.Controls.Add(control);
+            initialize();
+            form.Show();
+            return (DataGridView)control.Controls.Find(grid, true).Single();
+        }
+
+        [Fact]
+        public void ThePartsUnitsAndCostsTabsShowTheRowsOfItemMastersThatAreNotDeleted()
+        {
+            DataSet ds = PartsData();
+            ds.Tables["ParadigmPlusParts_Parts"].Rows.Add("DOOR-1", "Door", "EA", "FT");
+            ds.Tables["UnitsOfMeasure"].Columns.Add("Status", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Rows.Add(1, "EA", true, false, true);
+            ds.Tables["ItemMasterStandardCosting"].Rows.Add(1);
+            using (Form form = new Form())
+            using (ParadigmPlusPartsControl parts = new ParadigmPlusPartsControl())
+            using (UnitsOfMeasureControl units = new UnitsOfMeasureControl())
+            using (StandardCostingControl costs = new StandardCostingControl())
+            {
+                DataGridView[] grids =
+                {
+                    Tab(form, parts, () => parts.Initialize(ds, new BindingSource(), null, false), "dgvParadigmPlusParts"),
+                    Tab(form, units, () => units.Initialize(ds, null, null, false), "dgvUnitsOfMeasure"),
+                    Tab(form, costs, () => costs.Initialize(ds, null, false), "dgvStandardCosting")
+                };
+
+                Assert.Equal(new[] { 1, 1, 1 }, grids.Select(grid => grid.Rows.Cast<DataGridViewRow>().Count(row => !row.IsNewRow)));
+            }
+        }
+
+        [Fact]
+        public void APartsAvailableDateAfterItsObsoleteDateIsReportedAsSuch()
+        {
+            DataSet ds = PartsData();
+            DataTable parts = ds.Tables["ParadigmPlusParts_Parts"];
+            foreach (string column in new[] { "AvailableDate", "EndMfgDate", "ObsoleteDate" })
+                parts.Columns.Add(column, typeof(DateTime));
+            DateTime day = new DateTime(2024, 5, 10);
+            parts.Rows.Add("DOOR-1", "Door", "EA", "FT", day, day.AddDays(1), day.AddDays(-1));
+            using (Form form = new Form())
+            using (ParadigmPlusPartsControl control = new ParadigmPlusPartsControl())
+            {
+                DataGridViewCell obsolete = Tab(form, control, () => control.Initialize(ds, new BindingSource(), null, false), "dgvParadigmPlusParts").Rows[0].Cells["chObsoleteDate"];
+                Assert.NotNull(obsolete.FormattedValue);
+
+                Assert.Equal("The available date cannot be after the obsolete date. ", obsolete.ErrorText);
             }
         }
 
