@@ -407,7 +407,7 @@ namespace TrackPointMaintenance
                         if (filter == null) filter += itemMastersFilterID;
                         else filter = filter + "AND " + itemMastersFilterID;
                     }
-                    else
+                    else if (condition == "IN")
                     {
                         // This replaces any branch or vendor filter built above. No rows can pass
                         // it anyway.
@@ -447,7 +447,7 @@ namespace TrackPointMaintenance
                         if (filter == null) filter += itemMastersFilterID;
                         else filter = filter + " AND " + itemMastersFilterID;
                     }
-                    else
+                    else if (condition == "IN")
                     {
                         filter = "1 = 0";  // We didn't find any matches: filter out all rows
                     }

@@ -211,26 +211,29 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
-        public void ThePartsUnitsAndCostsTabsShowTheRowsOfItemMastersThatAreNotDeleted()
+        public void ThePartsUnitsCostsAndVendorPartsTabsShowTheRowsOfItemMastersThatAreNotDeleted()
         {
             DataSet ds = PartsData();
             ds.Tables["ParadigmPlusParts_Parts"].Rows.Add("DOOR-1", "Door", "EA", "FT");
             ds.Tables["UnitsOfMeasure"].Columns.Add("Status", typeof(bool));
             ds.Tables["UnitsOfMeasure"].Rows.Add(1, "EA", true, false, true);
             ds.Tables["ItemMasterStandardCosting"].Rows.Add(1);
+            ds.Tables["VendorPartLocations"].Rows.Add(1, 10, 0);
             using (Form form = new Form())
             using (ParadigmPlusPartsControl parts = new ParadigmPlusPartsControl())
             using (UnitsOfMeasureControl units = new UnitsOfMeasureControl())
             using (StandardCostingControl costs = new StandardCostingControl())
+            using (VendorPartLocationsControl vendorParts = new VendorPartLocationsControl())
             {
                 DataGridView[] grids =
                 {
                     Tab(form, parts, () => parts.Initialize(ds, new BindingSource(), null, false), "dgvParadigmPlusParts"),
                     Tab(form, units, () => units.Initialize(ds, null, null, false), "dgvUnitsOfMeasure"),
-                    Tab(form, costs, () => costs.Initialize(ds, null, false), "dgvStandardCosting")
+                    Tab(form, costs, () => costs.Initialize(ds, null, false), "dgvStandardCosting"),
+                    Tab(form, vendorParts, () => vendorParts.Initialize(ds, null, false), "dgvVendorPartLocations")
                 };
 
-                Assert.Equal(new[] { 1, 1, 1 }, grids.Select(grid => grid.Rows.Cast<DataGridViewRow>().Count(row => !row.IsNewRow)));
+                Assert.Equal(new[] { 1, 1, 1, 1 }, grids.Select(grid => grid.Rows.Cast<DataGridViewRow>().Count(row => !row.IsNewRow)));
             }
         }
 
