@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using System.Windows.Forms;
 using TormeVex;
 using TormeVex.Quotation;
 using Xunit;
@@ -220,6 +221,25 @@ namespace ZALDETIA.WorkflowProject.Tests
             Assert.Equal(new[] { 2 }, m_oServer.LastGroupIDs);
             Helper().GetQuoteTasksForUser(1, false, false, 0, 10, QuoteTaskSortOptions.Deadline);
             Assert.Equal(new[] { 1 }, m_oServer.LastGroupIDs);
+        }
+
+        [Fact]
+        public void ViewTaskInfo_IsReadOnlyUnlessTheUserHoldsTheGroupsRightAndMayModifyQuotes()
+        {
+            m_oApp.AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration();
+            m_oServer.Groups.Add(new WorkflowGroup { GroupID = 1, SecuritySetting = "Shop" });
+            QuoteWFInfo info = Build.Info(Today, 5);
+            QuoteTask task = Build.Task(info, 1, Today, 1, QuoteTaskStatuses.Active);
+            task.GroupID = 1;
+            Func<string, List<string>> titles = rights =>
+            {
+                m_oApp.User.SecurityXML = "<ZALDETIASecurity>" + rights + "</ZALDETIASecurity>";
+                return MessageBoxCloser.Answer(() => Helper().ViewTaskInfo(info, task, false), dialog => DialogResult.Cancel);
+            };
+
+            Assert.Equal(new[] { "View Task Info" }, titles("<WorkflowCanModifyQuote value=\"1\" />"));
+            Assert.Equal(new[] { "View Task Info" }, titles("<Shop value=\"1\" />"));
+            Assert.Equal(new[] { "Edit Task" }, titles("<Shop value=\"1\" /><WorkflowCanModifyQuote value=\"1\" />"));
         }
 
         [Fact]
