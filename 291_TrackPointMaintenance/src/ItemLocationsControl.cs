@@ -576,7 +576,7 @@ namespace TrackPointMaintenance
                     !Decimal.TryParse(oValue.ToString(), out decValue))
                 {
                     errorMessage = string.Format("The {0} must be a numeric value greater than or equal to zero",
-                                                "ordered quantity");
+                                                "service level");
                 }
                 else
                 if ( decValue >= 1)

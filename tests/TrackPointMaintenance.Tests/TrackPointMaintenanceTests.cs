@@ -29,10 +29,15 @@ namespace TrackPointMaintenance.Tests
             Directory.Delete(m_sFolder, true);
         }
 
-        private FormScheduler Window(string Rights)
+        private SchedulerConfiguration Config()
         {
             new Encryption().Encrypt("<scheduler><config TrackPointMassMaintenance=\"true\" /></scheduler>", Path.Combine(m_sFolder, "scheduler.config.enc"));
-            SchedulerConfiguration config = new SchedulerConfiguration(m_sFolder, "");
+            return new SchedulerConfiguration(m_sFolder, "");
+        }
+
+        private FormScheduler Window(string Rights)
+        {
+            SchedulerConfiguration config = Config();
             clsUser user = new clsUser { UserName = "planner", UserID = Guid.NewGuid(), SecurityXML = "<ZALDETIASecurity>" + Rights + "</ZALDETIASecurity>" };
             BaseDataAccess data = new BaseDataAccess();
             data.Initialize("", "", "", Guid.Empty, config, user, "");
@@ -253,6 +258,23 @@ namespace TrackPointMaintenance.Tests
                 Assert.NotNull(obsolete.FormattedValue);
 
                 Assert.Equal("The available date cannot be after the obsolete date. ", obsolete.ErrorText);
+            }
+        }
+
+        [Fact]
+        public void AnItemLocationsServiceLevelThatIsNoNumberIsReportedAsSuch()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables["ItemMasters"].Columns.Add("IsDeleted", typeof(bool));
+            ds.Tables["ItemLocations"].Columns.Add("ServiceLevel");
+            ds.Tables["ItemLocations"].Rows[0]["ServiceLevel"] = "high";
+            using (Form form = new Form())
+            using (ItemLocationsControl control = new ItemLocationsControl())
+            {
+                DataGridViewCell level = Tab(form, control, () => control.Initialize(ds, null, false, Config()), "dgvItemLocations").Rows[0].Cells["chServiceLevel"];
+                Assert.NotNull(level.FormattedValue);
+
+                Assert.Equal("The service level must be a numeric value greater than or equal to zero", level.ErrorText);
             }
         }
 
