@@ -114,7 +114,7 @@ namespace TrackPointMaintenance
                     if (!found)
                     {
                         DataRow location = itemLocations.NewRow();
-                        location["ItemMasterID"] = itemMaster["ItemMasterID"];
+                        location["ItemMasterID"] = itemMaster["ID"];
                         location["BranchID"] = branchID;
                         itemLocations.Rows.Add(location);
                     }
@@ -133,9 +133,9 @@ namespace TrackPointMaintenance
             DataGridViewRow row = dgvItemMasters.Rows[e.RowIndex];
             DataRowView view = row.DataBoundItem as DataRowView;
             string value = row.Cells[e.ColumnIndex].FormattedValue.ToString();
-            if (!row.IsNewRow && view != null && view["ItemMasterID"] != DBNull.Value && value != m_sValueBeforeEdit)
+            if (!row.IsNewRow && view != null && view["ID"] != DBNull.Value && value != m_sValueBeforeEdit)
             {
-                m_oChanges.Add(view["ItemMasterID"].ToString(), dgvItemMasters.Columns[e.ColumnIndex].HeaderText, m_sValueBeforeEdit, value);
+                m_oChanges.Add(view["ID"].ToString(), dgvItemMasters.Columns[e.ColumnIndex].HeaderText, m_sValueBeforeEdit, value);
             }
         }
     }

@@ -80,10 +80,10 @@ namespace TrackPointMaintenance
             Relate(ds, "VendorsToVendorPartLocations", "Vendors", "VendorID", "VendorPartLocations", "VendorID");
             Relate(ds, "ItemGroupsToItemMasters", "ItemGroups", "GroupID", "ItemMasters", "GroupID");
             Relate(ds, "ItemTypesToItemMasters", "ItemTypes", "ItemTypeID", "ItemMasters", "ItemTypeID");
-            Relate(ds, "ItemMastersToItemLocations", "ItemMasters", "ItemMasterID", "ItemLocations", "ItemMasterID");
-            Relate(ds, "ItemMastersToVendorPartLocations", "ItemMasters", "ItemMasterID", "VendorPartLocations", "ItemMasterID");
-            Relate(ds, "ItemMastersToUnitsOfMeasure", "ItemMasters", "ItemMasterID", "UnitsOfMeasure", "ItemMasterID");
-            Relate(ds, "ItemMastersToItemMasterStandardCosting", "ItemMasters", "ItemMasterID", "ItemMasterStandardCosting", "ItemMasterID");
+            Relate(ds, "ItemMastersToItemLocations", "ItemMasters", "ID", "ItemLocations", "ItemMasterID");
+            Relate(ds, "ItemMastersToVendorPartLocations", "ItemMasters", "ID", "VendorPartLocations", "ItemMasterID");
+            Relate(ds, "ItemMastersToUnitsOfMeasure", "ItemMasters", "ID", "UnitsOfMeasure", "ItemMasterID");
+            Relate(ds, "ItemMastersToItemMasterStandardCosting", "ItemMasters", "ID", "ItemMasterStandardCosting", "ItemMasterID");
             if (ds.Tables.Contains("ParadigmPlusParts_Parts"))
                 Relate(ds, "ItemMastersToParadigmPlusParts", "ItemMasters", "Code", "ParadigmPlusParts_Parts", "PartNumber");
         }

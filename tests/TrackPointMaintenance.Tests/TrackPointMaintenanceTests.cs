@@ -82,7 +82,7 @@ namespace TrackPointMaintenance.Tests
             {
                 { "ParentBranches", new[] { "BranchID" } }, { "Branches", new[] { "BranchID", "ParentBranchID", "Name", "IsActive" } },
                 { "BranchSubLocations", new[] { "BranchID" } }, { "Vendors", new[] { "VendorID" } }, { "ItemGroups", new[] { "GroupID" } },
-                { "ItemTypes", new[] { "ItemTypeID" } }, { "ItemMasters", new[] { "ItemMasterID", "Code", "Description", "GroupID", "ItemTypeID" } },
+                { "ItemTypes", new[] { "ItemTypeID" } }, { "ItemMasters", new[] { "ID", "Code", "Description", "GroupID", "ItemTypeID" } },
                 { "ItemLocations", new[] { "ItemMasterID", "BranchID" } }, { "VendorPartLocations", new[] { "ItemMasterID", "BranchID", "VendorID" } },
                 { "UnitsOfMeasure", new[] { "ItemMasterID", "UnitName", "IsResellUoM", "IsCutLengthUoM" } },
                 { "ItemMasterStandardCosting", new[] { "ItemMasterID" } },
