@@ -19,7 +19,8 @@ namespace ZALDETIA.WorkflowProject.Tests
 
         public WorkflowHelperTests()
         {
-            m_oApp = new clsApplicationObject { User = new clsUser { UserID = Guid.NewGuid() }, DataAccess = m_oServer, RemoteDataAccessSQL = m_oServer };
+            m_oApp = new clsApplicationObject { User = new clsUser { UserID = Guid.NewGuid() }, DataAccess = m_oServer, RemoteDataAccessSQL = m_oServer,
+                AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() };
         }
 
         private WorkflowHelper Helper()
@@ -226,7 +227,6 @@ namespace ZALDETIA.WorkflowProject.Tests
         [Fact]
         public void ViewTaskInfo_IsReadOnlyUnlessTheUserHoldsTheGroupsRightAndMayModifyQuotes()
         {
-            m_oApp.AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration();
             m_oServer.Groups.Add(new WorkflowGroup { GroupID = 1, SecuritySetting = "Shop" });
             QuoteWFInfo info = Build.Info(Today, 5);
             QuoteTask task = Build.Task(info, 1, Today, 1, QuoteTaskStatuses.Active);
@@ -240,6 +240,24 @@ namespace ZALDETIA.WorkflowProject.Tests
             Assert.Equal(new[] { "View Task Info" }, titles("<WorkflowCanModifyQuote value=\"1\" />"));
             Assert.Equal(new[] { "View Task Info" }, titles("<Shop value=\"1\" />"));
             Assert.Equal(new[] { "Edit Task" }, titles("<Shop value=\"1\" /><WorkflowCanModifyQuote value=\"1\" />"));
+        }
+
+        [Fact]
+        public void AddAdHocLink_AsksToMoveTheChildToTheDayAfterTheParentEndsAndHoldsItBack()
+        {
+            QuoteWFInfo info = Build.Info(Today, 10);
+            QuoteTask parent = Build.Task(info, 1, Today, 3, QuoteTaskStatuses.Active);
+            QuoteTask child = Build.Task(info, 2, Today, 1, QuoteTaskStatuses.Active);
+
+            List<string> dialogs = MessageBoxCloser.Answer(() => Assert.True(Helper().AddAdHocLink(info, parent, child)),
+                dialog => dialog is FormEditWorkflowLink ? DialogResult.OK : DialogResult.Cancel);
+
+            Assert.Equal(2, dialogs.Count);
+            Notification move = info.Notifications.Single();
+            Assert.Equal(new object[] { child, Today.AddDays(3) }, new object[] { move.Task, move.TargetDate });
+            Assert.True(info.TaskLinks.Single().IsAdHoc);
+            Assert.Equal(QuoteTaskStatuses.Inactive, child.Status);
+            Assert.Equal(new[] { 2 }, parent.ChildTasks);
         }
 
         [Fact]
