@@ -29,10 +29,15 @@ namespace TrackPointMaintenance.Tests
             Directory.Delete(m_sFolder, true);
         }
 
-        private FormScheduler Window(string Rights)
+        private SchedulerConfiguration Config()
         {
             new Encryption().Encrypt("<scheduler><config TrackPointMassMaintenance=\"true\" /></scheduler>", Path.Combine(m_sFolder, "scheduler.config.enc"));
-            SchedulerConfiguration config = new SchedulerConfiguration(m_sFolder, "");
+            return new SchedulerConfiguration(m_sFolder, "");
+        }
+
+        private FormScheduler Window(string Rights)
+        {
+            SchedulerConfiguration config = Config();
             clsUser user = new clsUser { UserName = "planner", UserID = Guid.NewGuid(), SecurityXML = "<ZALDETIASecurity>" + Rights + "</ZALDETIASecurity>" };
             BaseDataAccess data = new BaseDataAccess();
             data.Initialize("", "", "", Guid.Empty, config, user, "");
@@ -77,7 +82,7 @@ namespace TrackPointMaintenance.Tests
             {
                 { "ParentBranches", new[] { "BranchID" } }, { "Branches", new[] { "BranchID", "ParentBranchID", "Name", "IsActive" } },
                 { "BranchSubLocations", new[] { "BranchID" } }, { "Vendors", new[] { "VendorID" } }, { "ItemGroups", new[] { "GroupID" } },
-                { "ItemTypes", new[] { "ItemTypeID" } }, { "ItemMasters", new[] { "ItemMasterID", "Code", "Description", "GroupID", "ItemTypeID" } },
+                { "ItemTypes", new[] { "ItemTypeID" } }, { "ItemMasters", new[] { "ID", "Code", "Description", "GroupID", "ItemTypeID" } },
                 { "ItemLocations", new[] { "ItemMasterID", "BranchID" } }, { "VendorPartLocations", new[] { "ItemMasterID", "BranchID", "VendorID" } },
                 { "UnitsOfMeasure", new[] { "ItemMasterID", "UnitName", "IsResellUoM", "IsCutLengthUoM" } },
                 { "ItemMasterStandardCosting", new[] { "ItemMasterID" } },
@@ -171,8 +176,7 @@ namespace TrackPointMaintenance.Tests
             Assert.Equal(new object[] { "DOOR-1", "Door", "EA", "FT" }, part.ItemArray);
         }
 
-        [Fact]
-        public void ThePartsTabOffersTheDiscountCodesAndDiscountsOfThePartsDatabaseAsTheDataAccessLoadsThem()
+        private static DataSet PartsData()
         {
             DataSet ds = TrackPointData();
             ds.Tables["ItemMasters"].Columns.Add("IsDeleted", typeof(bool));
@@ -181,6 +185,13 @@ namespace TrackPointMaintenance.Tests
                     ds.Tables.Add("ParadigmPlusParts_" + table);
             foreach (string table in TrackPointMaintenanceDataAccess.PartDiscountTables)
                 ds.Tables.Add(table);
+            return ds;
+        }
+
+        [Fact]
+        public void ThePartsTabOffersTheDiscountCodesAndDiscountsOfThePartsDatabaseAsTheDataAccessLoadsThem()
+        {
+            DataSet ds = PartsData();
             ds.Tables["DiscountCodes"].Columns.Add("Name");
             ds.Tables["DiscountCodes"].Rows.Add("DC-10");
             ds.Tables["Discounts"].Columns.Add("DiscountName");
@@ -193,6 +204,77 @@ namespace TrackPointMaintenance.Tests
 
                 Assert.Equal(1, ((BindingSource)((DataGridViewComboBoxColumn)grid.Columns["cboDiscountCodeName"]).DataSource).Count);
                 Assert.Equal(1, ((BindingSource)((DataGridViewComboBoxColumn)grid.Columns["chDiscountName"]).DataSource).Count);
+            }
+        }
+
+        private static DataGridView Tab(Form form, UserControl control, Action initialize, string grid)
+        {
+            form.Controls.Add(control);
+            initialize();
+            form.Show();
+            return (DataGridView)control.Controls.Find(grid, true).Single();
+        }
+
+        [Fact]
+        public void ThePartsUnitsCostsAndVendorPartsTabsShowTheRowsOfItemMastersThatAreNotDeleted()
+        {
+            DataSet ds = PartsData();
+            ds.Tables["ParadigmPlusParts_Parts"].Rows.Add("DOOR-1", "Door", "EA", "FT");
+            ds.Tables["UnitsOfMeasure"].Columns.Add("Status", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Rows.Add(1, "EA", true, false, true);
+            ds.Tables["ItemMasterStandardCosting"].Rows.Add(1);
+            ds.Tables["VendorPartLocations"].Rows.Add(1, 10, 0);
+            using (Form form = new Form())
+            using (ParadigmPlusPartsControl parts = new ParadigmPlusPartsControl())
+            using (UnitsOfMeasureControl units = new UnitsOfMeasureControl())
+            using (StandardCostingControl costs = new StandardCostingControl())
+            using (VendorPartLocationsControl vendorParts = new VendorPartLocationsControl())
+            {
+                DataGridView[] grids =
+                {
+                    Tab(form, parts, () => parts.Initialize(ds, new BindingSource(), null, false), "dgvParadigmPlusParts"),
+                    Tab(form, units, () => units.Initialize(ds, null, null, false), "dgvUnitsOfMeasure"),
+                    Tab(form, costs, () => costs.Initialize(ds, null, false), "dgvStandardCosting"),
+                    Tab(form, vendorParts, () => vendorParts.Initialize(ds, null, false), "dgvVendorPartLocations")
+                };
+
+                Assert.Equal(new[] { 1, 1, 1, 1 }, grids.Select(grid => grid.Rows.Cast<DataGridViewRow>().Count(row => !row.IsNewRow)));
+            }
+        }
+
+        [Fact]
+        public void APartsAvailableDateAfterItsObsoleteDateIsReportedAsSuch()
+        {
+            DataSet ds = PartsData();
+            DataTable parts = ds.Tables["ParadigmPlusParts_Parts"];
+            foreach (string column in new[] { "AvailableDate", "EndMfgDate", "ObsoleteDate" })
+                parts.Columns.Add(column, typeof(DateTime));
+            DateTime day = new DateTime(2024, 5, 10);
+            parts.Rows.Add("DOOR-1", "Door", "EA", "FT", day, day.AddDays(1), day.AddDays(-1));
+            using (Form form = new Form())
+            using (ParadigmPlusPartsControl control = new ParadigmPlusPartsControl())
+            {
+                DataGridViewCell obsolete = Tab(form, control, () => control.Initialize(ds, new BindingSource(), null, false), "dgvParadigmPlusParts").Rows[0].Cells["chObsoleteDate"];
+                Assert.NotNull(obsolete.FormattedValue);
+
+                Assert.Equal("The available date cannot be after the obsolete date. ", obsolete.ErrorText);
+            }
+        }
+
+        [Fact]
+        public void AnItemLocationsServiceLevelThatIsNoNumberIsReportedAsSuch()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables["ItemMasters"].Columns.Add("IsDeleted", typeof(bool));
+            ds.Tables["ItemLocations"].Columns.Add("ServiceLevel");
+            ds.Tables["ItemLocations"].Rows[0]["ServiceLevel"] = "high";
+            using (Form form = new Form())
+            using (ItemLocationsControl control = new ItemLocationsControl())
+            {
+                DataGridViewCell level = Tab(form, control, () => control.Initialize(ds, null, false, Config()), "dgvItemLocations").Rows[0].Cells["chServiceLevel"];
+                Assert.NotNull(level.FormattedValue);
+
+                Assert.Equal("The service level must be a numeric value greater than or equal to zero", level.ErrorText);
             }
         }
 
