@@ -37,6 +37,15 @@ public class AxisAndDataTests
     }
 
     [Fact]
+    public void PercentScale_TakesTheAutoStepAsAPercentOfTheWholeRange()
+    {
+        // -50..50 rounds out to -56..56: the auto step 11 is 9% of the range 112.
+        ScaleInfo scale = new ScaleManager().PrepareScale(AxisLabelTypes.ValueLabel, AxisScaleTypes.Percent, 10, 50, -50, false);
+
+        Assert.Equal(9, scale.Scale);
+    }
+
+    [Fact]
     public void NumericLabels_StandAtEveryStepSpacedByTheStepInPixels()
     {
         XYAxisStyle style = new XYAxisStyle { AxisType = AxisTypes.Horizontal };

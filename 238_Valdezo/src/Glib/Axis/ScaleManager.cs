@@ -52,7 +52,7 @@ namespace Valdezo.Glib.Axis
 			else 
 			{
 				calcutedScale = CalculateAutoScale(labelType, fitBorder, ref max, ref min);
-				calcutedScale = Math.Floor(calcutedScale * 100 / max - min);
+				calcutedScale = Math.Floor(calcutedScale * 100 / (max - min));
 			}
 			return new ScaleInfo(scaleType, min, max, calcutedScale);
 		}
