@@ -23,7 +23,8 @@ public class HorizontalStackedBar100Tests
         for (int i = 0; i < 8; i++)
         {
             HitTestInfo hit = chart.ChartControl.ToolTip[i];
-            Assert.Equal(sales[hit.RowNumber, hit.ColumnNumber], hit.Value, 3);
+            // Each value stands as its percent of its category's total.
+            Assert.Equal(sales[hit.RowNumber, hit.ColumnNumber] * 100 / (sales[0, hit.ColumnNumber] + sales[1, hit.ColumnNumber]), hit.Value, 3);
         }
     }
 }

@@ -16,7 +16,7 @@ namespace Valdezo.Charts.Bar
 	/// <summary>
 	/// Summary description for HorizontalStackedBar100.
 	/// </summary>
-	public class HorizontalStackedBar100 : HorizontalGroupBarChart
+	public partial class HorizontalStackedBar100 : HorizontalGroupBarChart
 	{
 		private float[] total;
 		private System.ComponentModel.Container components = null;
@@ -93,8 +93,7 @@ namespace Valdezo.Charts.Bar
 					{
 						currentVal = 0;
 						
-						// Raw values are accumulated and plotted without being scaled to percent;
-						// only the last series is pinned to max.
+						// The percents (MapData) are accumulated; the last series is pinned to max.
 						for(int index =0;index<=i;index ++)
 							currentVal +=(float)datapoint[index,j];
 

@@ -13,7 +13,7 @@ namespace Valdezo.Charts.Bar
 	/// <summary>
 	/// 세로 축 StackedBar 100%에 대한 클래스입니다.
 	/// </summary>
-	public sealed class VerticalStackedBar100 : VerticalGroupBarChart 
+	public sealed partial class VerticalStackedBar100 : VerticalGroupBarChart 
 	{
 		//ChartData를 100%로 조정해주기 위한 값들
 		private float[]	total; //Data의 Column에 대한 합계

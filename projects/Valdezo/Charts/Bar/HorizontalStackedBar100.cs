@@ -1,0 +1,20 @@
+// The piece of HorizontalStackedBar100 that adjusts its data to 100%: each value a percent of its category's total.
+using Valdezo.Data.DataSet;
+
+namespace Valdezo.Charts.Bar
+{
+	public partial class HorizontalStackedBar100
+	{
+		protected override void MapData(IValdezoData data)
+		{
+			base.MapData(data);
+			total = new float[datapoint.GetLength(1)];
+			for (int j = 0; j < total.Length; j++)
+				for (int i = 0; i < datapoint.GetLength(0); i++)
+					total[j] += datapoint[i, j];
+			for (int i = 0; i < datapoint.GetLength(0); i++)
+				for (int j = 0; j < total.Length; j++)
+					datapoint[i, j] = Data2Percent(datapoint[i, j], total[j]);
+		}
+	}
+}
