@@ -5,6 +5,7 @@ using System.Drawing.Imaging;
 using System.IO;
 using Valdezo.Data.DataSet;
 using Valdezo.Glib;
+using Valdezo.Glib.Axis;
 using Valdezo.Glib.Container;
 using Valdezo.Utils.HitTest;
 using Xunit;
@@ -68,6 +69,24 @@ public class ChartTests
             Assert.Equal(Sales[1, category] * pixelsPerUnit, south.Height, 0);
             if (category > 0) Assert.True(north.Left > bars[new Point(category - 1, 1)].Right);
         }
+    }
+
+    [Theory]
+    [InlineData(ChartTypes.VerticalBar)]
+    [InlineData(ChartTypes.HorizontalBar)]
+    public void BarChart_OnALogValueAxis_DrawsEachBarFromOneToTheLogOfItsValue(ChartTypes type)
+    {
+        bool vertical = type == ChartTypes.VerticalBar;
+        ValdezoChart chart = Chart(type, c => (vertical ? c.ChartControl.YAxisStyle : c.ChartControl.XAxisStyle).ScaleType = AxisScaleTypes.Log);
+        Draw(chart).Dispose();
+        Dictionary<Point, RectangleF> bars = Regions(chart);
+        Func<RectangleF, float> length = r => vertical ? r.Height : r.Width;
+
+        Assert.Equal(8, bars.Count);
+        float pixelsPerPower = length(bars[new Point(1, 0)]) / (float)Math.Log10(19);
+        for (int category = 0; category < 4; category++)
+            for (int series = 0; series < 2; series++)
+                Assert.InRange(length(bars[new Point(category, series)]) - Math.Log10(Sales[series, category]) * pixelsPerPower, -1.5, 1.5);
     }
 
     [Theory]

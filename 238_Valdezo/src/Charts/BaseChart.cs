@@ -2077,9 +2077,9 @@ namespace Valdezo.Charts
 		{
 			double logNum = number;
 			
-			// The log is taken only for non-negative numbers and a base above 0 other than 1. Any
-			// other input passes through unchanged.
-			if( this.XAxisStyle.ScaleType == AxisScaleTypes.Log && number >= 0 && XAxisStyle.Logbase > 0 && XAxisStyle.Logbase != 1)
+			// The log is taken only for positive numbers and a base above 0 other than 1. Any
+			// other input, zero included, passes through unchanged.
+			if( this.XAxisStyle.ScaleType == AxisScaleTypes.Log && number > 0 && XAxisStyle.Logbase > 0 && XAxisStyle.Logbase != 1)
 				logNum = Math.Log(number,XAxisStyle.Logbase);
 		
 			return logNum;
@@ -2089,7 +2089,7 @@ namespace Valdezo.Charts
 		{
 			double logNum = number;
 
-			if(YAxisStyle.ScaleType == AxisScaleTypes.Log && number >= 0 && YAxisStyle.Logbase > 0 && YAxisStyle.Logbase != 1)
+			if(YAxisStyle.ScaleType == AxisScaleTypes.Log && number > 0 && YAxisStyle.Logbase > 0 && YAxisStyle.Logbase != 1)
 				logNum = Math.Log(number,YAxisStyle.Logbase);
 			
 			return logNum;

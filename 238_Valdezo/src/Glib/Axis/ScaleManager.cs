@@ -96,8 +96,9 @@ namespace Valdezo.Glib.Axis
 			if (logbase <= 0)
 				throw new ArgumentException(" Logbase value much be gather than zero.");
 			
-			if (min < 0)
-				min = 0;
+			// Zero and below have no logarithm: the range starts at base^-2, as MakeLogDataRange has it.
+			if (min <= 0)
+				min = Math.Pow(logbase, -2);
 				
 			if (logbase <= 0)
 				throw new Exception(" Can't Calculate Scale (Logbase negative)");
