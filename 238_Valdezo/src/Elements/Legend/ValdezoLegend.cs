@@ -688,22 +688,10 @@ namespace Valdezo.Elements.Legend
 		// calculate how many rows
 		private int  GetRowItemCount(int rows,int itemcount)
 		{	
-			// rows == 0 is the single-symbol case and yields 0. Other counts are integer
-			// divisions, e.g. rows 2 with 5 items gives (5+1)/2 = 3, and rows 3 with 7 items gives
-			// 7/3 = 2.
+			// rows == 0 is the single-symbol case and yields 0. Otherwise enough items a row for
+			// all of them, e.g. rows 3 with 7 items gives 3.
 			if(rows == 0) return 0;
-			else if(rows==1) return itemcount;
-			else 
-				if(rows%2 == 0)
-				if(itemcount%2 ==0) // itemcount is even
-					return itemcount/rows;
-				else // itemcount is odd
-					return (itemcount+1)/rows;
-				else 
-				if(itemcount%2 ==0) // itemcount is even
-					return (itemcount+1)/rows;
-				else // itemcount is odd
-					return itemcount/rows;
+			else return (itemcount + rows - 1) / rows;
 		}
 
 		/// <summary>
