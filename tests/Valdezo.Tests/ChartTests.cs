@@ -129,6 +129,23 @@ public class ChartTests
         }
     }
 
+    [Fact]
+    public void HorizontalMultipleChart_DrawsEachBarOfItsSeriesFromTheAxisAtALengthScaledToItsValue()
+    {
+        ValdezoChart chart = Chart(ChartTypes.HorizontalMultiple, c => c.Style.DataPointLabel.Visible = true);
+        Draw(chart).Dispose();
+        Dictionary<Point, RectangleF> bars = Regions(chart);
+
+        Assert.Equal(4, bars.Count);
+        float pixelsPerUnit = bars[new Point(0, 1)].Width / 19f;
+        for (int category = 0; category < 4; category++)
+        {
+            Assert.Equal(chart.ChartControl.Plot.ViewportBound.Left, bars[new Point(0, category)].Left, 0);
+            Assert.Equal(Sales[0, category] * pixelsPerUnit, bars[new Point(0, category)].Width, 0);
+            if (category > 0) Assert.True(bars[new Point(0, category)].Bottom < bars[new Point(0, category - 1)].Top);
+        }
+    }
+
     /// <summary>
     /// The centres of the labels drawn beside the category axis: dark pixels in the band just
     /// past the tick marks, below the plot (vertical bars) or left of it (horizontal bars).
