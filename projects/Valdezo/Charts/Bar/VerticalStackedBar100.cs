@@ -1,4 +1,5 @@
-// The piece of VerticalStackedBar100 that adjusts its data to 100%: each value a percent of its category's total.
+// The piece of VerticalStackedBar100 that adjusts its data to 100%: each value a percent of its category's total
+// (an empty category, total 0, keeps its values).
 using Valdezo.Data.DataSet;
 
 namespace Valdezo.Charts.Bar
@@ -14,7 +15,7 @@ namespace Valdezo.Charts.Bar
 					total[j] += datapoint[i, j];
 			for (int i = 0; i < datapoint.GetLength(0); i++)
 				for (int j = 0; j < total.Length; j++)
-					datapoint[i, j] = Data2Percent(datapoint[i, j], total[j]);
+					if (total[j] != 0) datapoint[i, j] = Data2Percent(datapoint[i, j], total[j]);
 		}
 	}
 }
