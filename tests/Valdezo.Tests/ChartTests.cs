@@ -211,6 +211,30 @@ public class ChartTests
     }
 
     [Fact]
+    public void BubbleChart_CentresEachBubbleOnItsCategoryAndFirstSeriesValueSizedByTheSecond()
+    {
+        ValdezoChart chart = Chart(ChartTypes.Bubble);
+        Draw(chart).Dispose();
+        Dictionary<Point, RectangleF> bubbles = Regions(chart);
+
+        Assert.Equal(4, bubbles.Count);
+        Func<int, PointF> at = category =>
+        {
+            RectangleF r = bubbles[new Point(1, category)];
+            return new PointF(r.X + r.Width / 2, r.Y + r.Height / 2);
+        };
+        float step = at(1).X - at(0).X;
+        float pixelsPerUnit = (at(2).Y - at(1).Y) / (19f - 7f);
+        float pixelsPerSize = bubbles[new Point(1, 0)].Width / 8f;
+        for (int category = 0; category < 4; category++)
+        {
+            Assert.InRange(at(category).X - (at(0).X + category * step), -2.5f, 2.5f);
+            Assert.InRange(at(category).Y - (at(1).Y + (19 - Sales[0, category]) * pixelsPerUnit), -2.5f, 2.5f);
+            Assert.InRange(bubbles[new Point(1, category)].Width - Sales[1, category] * pixelsPerSize, -2.5f, 2.5f);
+        }
+    }
+
+    [Fact]
     public void PieChart_GivesEachSliceAnAngleInProportionToItsValue()
     {
         ValdezoChart chart = Chart(ChartTypes.Pie);
