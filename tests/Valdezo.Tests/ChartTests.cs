@@ -5,6 +5,7 @@ using System.Drawing.Imaging;
 using System.IO;
 using Valdezo.Data.DataSet;
 using Valdezo.Glib;
+using Valdezo.Glib.Axis;
 using Valdezo.Glib.Container;
 using Valdezo.Utils.HitTest;
 using Xunit;
@@ -73,6 +74,24 @@ public class ChartTests
     [Theory]
     [InlineData(ChartTypes.VerticalBar)]
     [InlineData(ChartTypes.HorizontalBar)]
+    public void BarChart_OnALogValueAxis_DrawsEachBarFromOneToTheLogOfItsValue(ChartTypes type)
+    {
+        bool vertical = type == ChartTypes.VerticalBar;
+        ValdezoChart chart = Chart(type, c => (vertical ? c.ChartControl.YAxisStyle : c.ChartControl.XAxisStyle).ScaleType = AxisScaleTypes.Log);
+        Draw(chart).Dispose();
+        Dictionary<Point, RectangleF> bars = Regions(chart);
+        Func<RectangleF, float> length = r => vertical ? r.Height : r.Width;
+
+        Assert.Equal(8, bars.Count);
+        float pixelsPerPower = length(bars[new Point(1, 0)]) / (float)Math.Log10(19);
+        for (int category = 0; category < 4; category++)
+            for (int series = 0; series < 2; series++)
+                Assert.InRange(length(bars[new Point(category, series)]) - Math.Log10(Sales[series, category]) * pixelsPerPower, -1.5, 1.5);
+    }
+
+    [Theory]
+    [InlineData(ChartTypes.VerticalBar)]
+    [InlineData(ChartTypes.HorizontalBar)]
     public void BarChart_DrawsEveryGroupWholeInsideThePlotCentredOnItsCategoryLabel(ChartTypes type)
     {
         ValdezoChart chart = Chart(type);
@@ -107,6 +126,23 @@ public class ChartTests
         {
             RectangleF bar = bars[new Point(0, category)];
             Assert.InRange(bar.X + bar.Width / 2 - labels[category], -2f, 2f);
+        }
+    }
+
+    [Fact]
+    public void HorizontalMultipleChart_DrawsEachBarOfItsSeriesFromTheAxisAtALengthScaledToItsValue()
+    {
+        ValdezoChart chart = Chart(ChartTypes.HorizontalMultiple, c => c.Style.DataPointLabel.Visible = true);
+        Draw(chart).Dispose();
+        Dictionary<Point, RectangleF> bars = Regions(chart);
+
+        Assert.Equal(4, bars.Count);
+        float pixelsPerUnit = bars[new Point(0, 1)].Width / 19f;
+        for (int category = 0; category < 4; category++)
+        {
+            Assert.Equal(chart.ChartControl.Plot.ViewportBound.Left, bars[new Point(0, category)].Left, 0);
+            Assert.Equal(Sales[0, category] * pixelsPerUnit, bars[new Point(0, category)].Width, 0);
+            if (category > 0) Assert.True(bars[new Point(0, category)].Bottom < bars[new Point(0, category - 1)].Top);
         }
     }
 
@@ -172,6 +208,30 @@ public class ChartTests
                 Assert.InRange(at(series, category).X - (at(0, 0).X + category * step), -1.5f, 1.5f);
                 Assert.InRange(at(series, category).Y - (at(0, 1).Y + (19 - Sales[series, category]) * pixelsPerUnit), -1.5f, 1.5f);
             }
+    }
+
+    [Fact]
+    public void BubbleChart_CentresEachBubbleOnItsCategoryAndFirstSeriesValueSizedByTheSecond()
+    {
+        ValdezoChart chart = Chart(ChartTypes.Bubble);
+        Draw(chart).Dispose();
+        Dictionary<Point, RectangleF> bubbles = Regions(chart);
+
+        Assert.Equal(4, bubbles.Count);
+        Func<int, PointF> at = category =>
+        {
+            RectangleF r = bubbles[new Point(1, category)];
+            return new PointF(r.X + r.Width / 2, r.Y + r.Height / 2);
+        };
+        float step = at(1).X - at(0).X;
+        float pixelsPerUnit = (at(2).Y - at(1).Y) / (19f - 7f);
+        float pixelsPerSize = bubbles[new Point(1, 0)].Width / 8f;
+        for (int category = 0; category < 4; category++)
+        {
+            Assert.InRange(at(category).X - (at(0).X + category * step), -2.5f, 2.5f);
+            Assert.InRange(at(category).Y - (at(1).Y + (19 - Sales[0, category]) * pixelsPerUnit), -2.5f, 2.5f);
+            Assert.InRange(bubbles[new Point(1, category)].Width - Sales[1, category] * pixelsPerSize, -2.5f, 2.5f);
+        }
     }
 
     [Fact]
