@@ -102,7 +102,7 @@ namespace WeltaRia.DECGraphic
                 return true;
             }
 
-            var message = session.FinishLine(FinishTypes.FinishAndExit);
+            var message = session.PassesFinishValidationChecks(FinishTypes.FinishAndExit) ?? session.FinishLine(FinishTypes.FinishAndExit);
             if (!string.IsNullOrEmpty(message))
             {
                 MessageBox.Show(this, message, Text);
