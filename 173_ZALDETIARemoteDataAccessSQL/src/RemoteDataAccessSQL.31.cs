@@ -81,7 +81,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         oSetup.Tax3 = Convert.ToDouble(dr["Tax3"]);
                         oSetup.Tax4 = Convert.ToDouble(dr["Tax4"]);
                         oSetup.TwoStepMarkupAmt = Convert.ToSingle(dr["TwoStepMarkupAmt"]);
-                        oSetup.TwoStepMarkupPct = Convert.ToSingle(dr["TwoStepMarkupAmt"]);
+                        oSetup.TwoStepMarkupPct = Convert.ToSingle(dr["TwoStepMarkupPct"]);
                         oSetup.TwoStepPrice = Convert.ToSingle(dr["TwoStepPrice"]);
 
                         oSetup.DealerFreight = Convert.ToSingle(dr["DealerFreight"]);

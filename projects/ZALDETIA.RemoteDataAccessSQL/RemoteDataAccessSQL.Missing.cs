@@ -79,7 +79,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             { "HashCodeNoLineItemNumbers", "HashCodeNoLineNumbers" }, { "TotalPrice", "Price" }, { "MasterName", "LineItemMasterName" },
             { "PKVersion", "ProductKnowledgeVer" }, { "LineNumber", "Number" }, { "FromQuoteTemplate", "isFromQuoteTemplate" },
             { "UnitConfigHashCode", "UnitConfigurationHashCode" }, { "UnitConfigHashCodeCheckDigit", "UnitConfigurationHashCheckDigit" },
-            { "UnitDrawingHashCodeCheckDigit", "UnitDrawingHashCheckDigit" }
+            { "UnitDrawingHashCodeCheckDigit", "UnitDrawingHashCheckDigit" }, { "CanceledTiny", "CanceledValue" }
         };
 
         /// <summary>Fills the master from its LineItemMaster row; the drawing needs loading from its hash when the row holds none.</summary>
@@ -140,7 +140,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <summary>The version one line row has no tables beside it: the row is the whole line (the columns the line names otherwise under its names).</summary>
         private void LoadLineItemSchemaVersionOne(clsLineItem lineItem, SqlConnection conn, LineItemTables tablesInUse, LineLoadingOptions loadingOptions)
         {
-            using (SqlCommand cmd = new SqlCommand("SELECT *, LineNumber AS Number, UnitDrawingComp AS SerializedDrawingPrimesNative, UnitDrawingHashCodeCheckDigit AS UnitDrawingHashCheckDigit FROM LineItems WHERE LineItemID = @LineItemID", conn))
+            using (SqlCommand cmd = new SqlCommand("SELECT *, LineNumber AS Number, UnitDrawingComp AS SerializedDrawingPrimesNative, UnitDrawingHashCodeCheckDigit AS UnitDrawingHashCheckDigit, CanceledTiny AS Canceled FROM LineItems WHERE LineItemID = @LineItemID", conn))
             {
                 cmd.CommandTimeout = CommandTimeOut;
                 cmd.Parameters.AddWithValue("@LineItemID", lineItem.LineItemID);

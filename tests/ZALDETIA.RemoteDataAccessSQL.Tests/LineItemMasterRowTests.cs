@@ -12,7 +12,7 @@ namespace ZALDETIA.RemoteDataAccessSQL.Tests
     {
         /// <summary>
         /// LoadLineItemMasterV2's row names some fields as the LineItemMaster table does (LineNumber,
-        /// MasterName, the hash check digits); the master gets them under its own names, and the
+        /// MasterName, the hash check digits, CanceledTiny); the master gets them under its own names, and the
         /// drawing is looked up by its hash only when the row holds none.
         /// </summary>
         [Fact]
@@ -26,8 +26,9 @@ namespace ZALDETIA.RemoteDataAccessSQL.Tests
             table.Columns.Add("UnitDrawingHashCodeCheckDigit", typeof(int));
             table.Columns.Add("UnitDrawingComp", typeof(byte[]));
             table.Columns.Add("DealerVendorID", typeof(int));
+            table.Columns.Add("CanceledTiny", typeof(byte));
             Guid id = Guid.NewGuid();
-            table.Rows.Add(id, 7, "Kitchen bay", "H1", 4, DBNull.Value, 12);
+            table.Rows.Add(id, 7, "Kitchen bay", "H1", 4, DBNull.Value, 12, (byte)1);
             MethodInfo fill = typeof(RemoteDataAccessSQL).GetMethod("FillLineItemMasterObject", BindingFlags.NonPublic | BindingFlags.Instance);
             clsLineItemMaster master = new clsLineItemMaster();
             object[] args = { master, null, false };
@@ -45,6 +46,7 @@ namespace ZALDETIA.RemoteDataAccessSQL.Tests
             Assert.Equal("Kitchen bay", master.LineItemMasterName);
             Assert.Equal(4, master.UnitDrawingHashCheckDigit);
             Assert.Equal(12, master.DealerVendor.VendorID);
+            Assert.Equal(1, master.CanceledValue);
             Assert.True((bool)args[2]);
         }
 
