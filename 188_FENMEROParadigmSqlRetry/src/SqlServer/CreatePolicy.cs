@@ -74,8 +74,7 @@ namespace FENMERO.ParadigmSqlRetry.SqlServer
             var waitAndRetryPolicy = Policy
                 .Handle<Exception>(exception => SqlServerTransientExceptionDetector.ShouldRetryOn(exception, _policyConfiguration.RetryAllExceptions))
                 .Or<TimeoutException>()
-                .OrInner<Win32Exception>(exception =>
-                    SqlServerTransientExceptionDetector.ShouldRetryOn(exception, _policyConfiguration.RetryAllExceptions))
+                .OrInner<Win32Exception>(SqlServerTransientExceptionDetector.ShouldRetryOn)
                 .WaitAndRetry(delay, onRetry);
 
 
@@ -116,8 +115,7 @@ namespace FENMERO.ParadigmSqlRetry.SqlServer
                 .Handle<Exception>(exception => 
                     SqlServerTransientExceptionDetector.ShouldRetryOn(exception, _policyConfiguration.RetryAllExceptions))
                 .Or<TimeoutException>()
-                .OrInner<Win32Exception>(exception =>
-                    SqlServerTransientExceptionDetector.ShouldRetryOn(exception, _policyConfiguration.RetryAllExceptions))
+                .OrInner<Win32Exception>(SqlServerTransientExceptionDetector.ShouldRetryOn)
                 .WaitAndRetryAsync(delay, onRetry);
 
             // Same nesting as the synchronous policy: breaker outside retry, chaos inside retry
