@@ -85,8 +85,8 @@ namespace ZALDETIA.ApplicationObject.Tests
             Assert.False(File.Exists(Path.Combine(m_sProfile, "TLogin.log")));
         }
 
-        [Fact]
-        public void ATerminalSessionCopiesTheListedFilesThatAreNotSharedAndRecordsTheSync()
+        /// <summary>A first login with the autoloader's list of these files, the profile's database current; shared: Reporting and Catalog from PK version 20.</summary>
+        private clsApplicationObject Login(DateTime autoloaderRan, params string[] listed)
         {
             TormeVex.TerminalServer.TerminalServer.ForceTerminalSessionForTesting = true;
             clsApplicationObject appObject = MakeAppObject("SharedDatabasesForTerminalServices=\"Reporting, Catalog\" TerminalServicesSharedPKDatabaseMinimumPKVersion=\"20\"");
@@ -95,10 +95,8 @@ namespace ZALDETIA.ApplicationObject.Tests
             Execute(rootDatabase,
                 "CREATE TABLE PKVendors (ID int, BackendName nvarchar(50), VendorStatus tinyint, DatabaseName nvarchar(50))",
                 "CREATE TABLE SQLToAccessDatabaseInfo (DBPath nvarchar(255))");
-            string[] listed = { @"\Data\Parts.mdb", @"\reporting.mdb", @"\Configurators\PP\PP1\PK10\ParadigmPlus.mdb", @"\Configurators\PP\PP1\PK42\ParadigmPlus.mdb" };
             foreach (string file in listed)
                 WriteAppFile(file);
-            DateTime autoloaderRan = new DateTime(2026, 12, 1, 10, 0, 0);
             File.WriteAllLines(Path.Combine(m_sApp, "MDBFileList.txt"), new[] { autoloaderRan.ToString(CultureInfo.InvariantCulture) }.Concat(listed));
 
             // The profile's database is current: its record holds the root database's times.
@@ -110,6 +108,14 @@ namespace ZALDETIA.ApplicationObject.Tests
                 @"\Braberen.sdf#" + root.CreationTime + "#" + root.LastWriteTime });
 
             Assert.True(Run(appObject));
+            return appObject;
+        }
+
+        [Fact]
+        public void ATerminalSessionCopiesTheListedFilesThatAreNotSharedAndRecordsTheSync()
+        {
+            DateTime autoloaderRan = new DateTime(2026, 12, 1, 10, 0, 0);
+            clsApplicationObject appObject = Login(autoloaderRan, @"\Data\Parts.mdb", @"\reporting.mdb", @"\Configurators\PP\PP1\PK10\ParadigmPlus.mdb", @"\Configurators\PP\PP1\PK42\ParadigmPlus.mdb");
 
             Assert.True(ProfileHas(@"\Data\Parts.mdb"));
             Assert.False(ProfileHas(@"\reporting.mdb"));
@@ -126,6 +132,14 @@ namespace ZALDETIA.ApplicationObject.Tests
             Assert.True(Run(appObject));
             Assert.False(ProfileHas(@"\Data\Parts.mdb"));
             Assert.Contains("no updates are needed", File.ReadAllText(TerminalServicesStartup.GetLogFilePath(appObject.AppConfig)));
+        }
+
+        [Fact]
+        public void AnOldCatalogIsCopiedEvenWhenAFolderBeforePP1StartsWithPK()
+        {
+            Login(new DateTime(2026, 12, 1, 10, 0, 0), @"\PKTools\Configurators\PP\PP1\PK10\ParadigmPlus.mdb");
+
+            Assert.True(ProfileHas(@"\PKTools\Configurators\PP\PP1\PK10\ParadigmPlus.mdb"));
         }
 
         [Fact]

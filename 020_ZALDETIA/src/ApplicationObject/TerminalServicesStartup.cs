@@ -660,7 +660,7 @@ namespace ZALDETIA.ApplicationObject
                 case "PARADIGMPLUS.MDB":
                 case "PARADIGMPLUS.DB3":
                     // ParadigmPlus databases count as shared only under a PP1 path with a \PK
-                    // folder. The digits after "\PK", up to the next backslash, are the PK
+                    // folder. The digits after the "\PK" past PP1, up to the next backslash, are the PK
                     // version. For example, "...\PK42\ParadigmPlus.mdb" gives 42, which must reach
                     // the configured minimum with the Catalog flag set. A non-numeric folder name
                     // is treated as shared.
@@ -669,7 +669,7 @@ namespace ZALDETIA.ApplicationObject
                         string sVersion;
 
                         sVersion = userProfileFilePath.Substring(userProfileFilePath.ToUpper().IndexOf("PP1"));
-                        sVersion = userProfileFilePath.Substring(userProfileFilePath.ToUpper().IndexOf(@"\PK") + 3);
+                        sVersion = sVersion.Substring(sVersion.ToUpper().IndexOf(@"\PK") + 3);
                         sVersion = sVersion.Substring(0, sVersion.IndexOf(@"\"));
 
                         int iVersion;
