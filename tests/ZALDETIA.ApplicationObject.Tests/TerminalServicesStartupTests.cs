@@ -85,7 +85,7 @@ namespace ZALDETIA.ApplicationObject.Tests
             Assert.False(File.Exists(Path.Combine(m_sProfile, "TLogin.log")));
         }
 
-        /// <summary>A first login with the autoloader's list of these files, the profile's database current; shared: Reporting and Catalog from PK version 20.</summary>
+        /// <summary>A first login with the autoloader's list of these files (the root database's own entry is not rewritten), the profile's database current; shared: Reporting and Catalog from PK version 20.</summary>
         private clsApplicationObject Login(DateTime autoloaderRan, params string[] listed)
         {
             TormeVex.TerminalServer.TerminalServer.ForceTerminalSessionForTesting = true;
@@ -95,7 +95,7 @@ namespace ZALDETIA.ApplicationObject.Tests
             Execute(rootDatabase,
                 "CREATE TABLE PKVendors (ID int, BackendName nvarchar(50), VendorStatus tinyint, DatabaseName nvarchar(50))",
                 "CREATE TABLE SQLToAccessDatabaseInfo (DBPath nvarchar(255))");
-            foreach (string file in listed)
+            foreach (string file in listed.Where(file => file != @"\Braberen.sdf"))
                 WriteAppFile(file);
             File.WriteAllLines(Path.Combine(m_sApp, "MDBFileList.txt"), new[] { autoloaderRan.ToString(CultureInfo.InvariantCulture) }.Concat(listed));
 
@@ -140,6 +140,23 @@ namespace ZALDETIA.ApplicationObject.Tests
             Login(new DateTime(2026, 12, 1, 10, 0, 0), @"\PKTools\Configurators\PP\PP1\PK10\ParadigmPlus.mdb");
 
             Assert.True(ProfileHas(@"\PKTools\Configurators\PP\PP1\PK10\ParadigmPlus.mdb"));
+        }
+
+        [Fact]
+        public void AfterTheAutoloaderRunsAgainOnlyTheRootFilesThatChangedAreCopiedAgain()
+        {
+            DateTime autoloaderRan = new DateTime(2026, 12, 1, 10, 0, 0);
+            clsApplicationObject appObject = Login(autoloaderRan, @"\Braberen.sdf", @"\Data\Same.mdb", @"\Data\Changed.mdb");
+            File.WriteAllText(Path.Combine(m_sProfile, "Data", "Same.mdb"), "kept");
+            string changed = Path.Combine(m_sApp, "Data", "Changed.mdb");
+            File.WriteAllText(changed, "new");
+            File.SetLastWriteTime(changed, DateTime.Now.AddHours(1));
+            File.WriteAllLines(Path.Combine(m_sApp, "MDBFileList.txt"), new[] { autoloaderRan.AddDays(1).ToString(CultureInfo.InvariantCulture), @"\Braberen.sdf", @"\Data\Same.mdb", @"\Data\Changed.mdb" });
+
+            Assert.True(Run(appObject));
+
+            Assert.Equal("kept", File.ReadAllText(Path.Combine(m_sProfile, "Data", "Same.mdb")));
+            Assert.Equal("new", File.ReadAllText(Path.Combine(m_sProfile, "Data", "Changed.mdb")));
         }
 
         [Fact]
