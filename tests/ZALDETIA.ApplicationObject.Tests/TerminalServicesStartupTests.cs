@@ -85,8 +85,8 @@ namespace ZALDETIA.ApplicationObject.Tests
             Assert.False(File.Exists(Path.Combine(m_sProfile, "TLogin.log")));
         }
 
-        [Fact]
-        public void ATerminalSessionCopiesTheListedFilesThatAreNotSharedAndRecordsTheSync()
+        /// <summary>A first login with the autoloader's list of these files (the root database's own entry is not rewritten), the profile's database current; shared: Reporting and Catalog from PK version 20.</summary>
+        private clsApplicationObject Login(DateTime autoloaderRan, params string[] listed)
         {
             TormeVex.TerminalServer.TerminalServer.ForceTerminalSessionForTesting = true;
             clsApplicationObject appObject = MakeAppObject("SharedDatabasesForTerminalServices=\"Reporting, Catalog\" TerminalServicesSharedPKDatabaseMinimumPKVersion=\"20\"");
@@ -95,10 +95,8 @@ namespace ZALDETIA.ApplicationObject.Tests
             Execute(rootDatabase,
                 "CREATE TABLE PKVendors (ID int, BackendName nvarchar(50), VendorStatus tinyint, DatabaseName nvarchar(50))",
                 "CREATE TABLE SQLToAccessDatabaseInfo (DBPath nvarchar(255))");
-            string[] listed = { @"\Data\Parts.mdb", @"\reporting.mdb", @"\Configurators\PP\PP1\PK10\ParadigmPlus.mdb", @"\Configurators\PP\PP1\PK42\ParadigmPlus.mdb" };
-            foreach (string file in listed)
+            foreach (string file in listed.Where(file => file != @"\Braberen.sdf"))
                 WriteAppFile(file);
-            DateTime autoloaderRan = new DateTime(2026, 12, 1, 10, 0, 0);
             File.WriteAllLines(Path.Combine(m_sApp, "MDBFileList.txt"), new[] { autoloaderRan.ToString(CultureInfo.InvariantCulture) }.Concat(listed));
 
             // The profile's database is current: its record holds the root database's times.
@@ -110,6 +108,14 @@ namespace ZALDETIA.ApplicationObject.Tests
                 @"\Braberen.sdf#" + root.CreationTime + "#" + root.LastWriteTime });
 
             Assert.True(Run(appObject));
+            return appObject;
+        }
+
+        [Fact]
+        public void ATerminalSessionCopiesTheListedFilesThatAreNotSharedAndRecordsTheSync()
+        {
+            DateTime autoloaderRan = new DateTime(2026, 12, 1, 10, 0, 0);
+            clsApplicationObject appObject = Login(autoloaderRan, @"\Data\Parts.mdb", @"\reporting.mdb", @"\Configurators\PP\PP1\PK10\ParadigmPlus.mdb", @"\Configurators\PP\PP1\PK42\ParadigmPlus.mdb");
 
             Assert.True(ProfileHas(@"\Data\Parts.mdb"));
             Assert.False(ProfileHas(@"\reporting.mdb"));
@@ -126,6 +132,31 @@ namespace ZALDETIA.ApplicationObject.Tests
             Assert.True(Run(appObject));
             Assert.False(ProfileHas(@"\Data\Parts.mdb"));
             Assert.Contains("no updates are needed", File.ReadAllText(TerminalServicesStartup.GetLogFilePath(appObject.AppConfig)));
+        }
+
+        [Fact]
+        public void AnOldCatalogIsCopiedEvenWhenAFolderBeforePP1StartsWithPK()
+        {
+            Login(new DateTime(2026, 12, 1, 10, 0, 0), @"\PKTools\Configurators\PP\PP1\PK10\ParadigmPlus.mdb");
+
+            Assert.True(ProfileHas(@"\PKTools\Configurators\PP\PP1\PK10\ParadigmPlus.mdb"));
+        }
+
+        [Fact]
+        public void AfterTheAutoloaderRunsAgainOnlyTheRootFilesThatChangedAreCopiedAgain()
+        {
+            DateTime autoloaderRan = new DateTime(2026, 12, 1, 10, 0, 0);
+            clsApplicationObject appObject = Login(autoloaderRan, @"\Braberen.sdf", @"\Data\Same.mdb", @"\Data\Changed.mdb");
+            File.WriteAllText(Path.Combine(m_sProfile, "Data", "Same.mdb"), "kept");
+            string changed = Path.Combine(m_sApp, "Data", "Changed.mdb");
+            File.WriteAllText(changed, "new");
+            File.SetLastWriteTime(changed, DateTime.Now.AddHours(1));
+            File.WriteAllLines(Path.Combine(m_sApp, "MDBFileList.txt"), new[] { autoloaderRan.AddDays(1).ToString(CultureInfo.InvariantCulture), @"\Braberen.sdf", @"\Data\Same.mdb", @"\Data\Changed.mdb" });
+
+            Assert.True(Run(appObject));
+
+            Assert.Equal("kept", File.ReadAllText(Path.Combine(m_sProfile, "Data", "Same.mdb")));
+            Assert.Equal("new", File.ReadAllText(Path.Combine(m_sProfile, "Data", "Changed.mdb")));
         }
 
         [Fact]
