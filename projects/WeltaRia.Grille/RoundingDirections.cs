@@ -1,11 +1,12 @@
 namespace WeltaRia
 {
-    /// <summary>Which way a PK library rounds a price or length (see AVSAPKLibrary.Round).</summary>
+    /// <summary>Which way a PK library rounds a price or length (see AVSAPKLibrary.Round); as a number,
+    /// 0 is the nearest, 1 down and 2 up, as 253's rounding samples pair them.</summary>
     public enum RoundingDirections
     {
         Nearest,
-        Up,
         Down,
+        Up,
         Away,
         Away_From_Zero,
         Closest,
