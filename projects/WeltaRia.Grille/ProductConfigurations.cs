@@ -17,7 +17,7 @@ namespace WeltaRia
         Stack,
         SkyWall,
         CommonFrame,
-        CornerUnit,
+        Corner,
         A,
         AddOnMult_Modular,
         AddOnMult_Modular_TandA,
@@ -52,8 +52,8 @@ namespace WeltaRia
         ComboUnit,
         ComplementaryDoorAndAccentMatchDoor,
         ComplexUnit,
-        Corner,
-        Cornered,
+        CornerUnit = Corner,  // the product database's name of the one value; declared last, so that Mono prints it
+        Cornered = ComplexUnit + 2,  // the numbers after it stay
         CornerGrid,
         CornerWindow,
         DividedHead,

@@ -491,7 +491,7 @@ namespace WeltaRia
         RakedBay,
         RakedBowBay,
         RakedBowBayR,
-        Rectangle,
+        Rectangular,
         Rectangle152,
         Rectangle_Cottage,
         Rectangle_Ellipse_1,
@@ -511,8 +511,8 @@ namespace WeltaRia
         Rectangle_With_Radius_Top_Corners,
         Rectangle_with_Triangle,
         RectangleWithDoubleRoundedCorner,
-        Rectangular,
-        RectDoubleSlider,
+        Rectangle = Rectangular,  // the product database's name of the one value; declared last, so that Mono prints it
+        RectDoubleSlider = RectangleWithDoubleRoundedCorner + 2,  // the numbers after it stay
         RectLeft_Isoceles_Triangle,
         RectLeft_Isoceles_Triangle_CutCorner,
         RectSingleSHung,
