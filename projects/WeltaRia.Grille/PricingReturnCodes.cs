@@ -3,7 +3,7 @@ namespace WeltaRia.Data
     /// <summary>How a dimensional price lookup rounds the width and height to the table's rows, and what it found.</summary>
     public enum PricingReturnCodes
     {
-        DontRound,
+        ExactWidthAndHeight,
         RoundHeight,
         RoundWidth,
         RoundBoth,
@@ -18,8 +18,8 @@ namespace WeltaRia.Data
         SmallestWidthAndHeight,
         NotLargerThanNextLargest,
         NotFoundInTable,
-        ExactWidthAndHeight,
-        WdsAndHeightNotLargerThanInput,
+        DontRound = ExactWidthAndHeight,  // one value: an exact width and height is no rounding ("=" both); declared last, so that Mono prints it
+        WdsAndHeightNotLargerThanInput = NotFoundInTable + 2,  // the numbers after it stay
         Limitation,
         BestFitMatch,
         NotFound
