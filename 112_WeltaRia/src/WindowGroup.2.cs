@@ -69,13 +69,13 @@ namespace WeltaRia
 				}
 				if (mg.CommonDLL.ShortDescription != null && mg.CommonDLL.ShortDescription.Length > 0)
 				{
-					myXmlTextWriter.WriteStartElement("longdescription");
+					myXmlTextWriter.WriteStartElement("shortdescription");
 					myXmlTextWriter.WriteAttributeString("Value", mg.CommonDLL.ShortDescription);
 					myXmlTextWriter.WriteEndElement();
 				}
 				if (mg.CommonDLL.LongDescription != null && mg.CommonDLL.LongDescription.Length > 0)
 				{
-					myXmlTextWriter.WriteStartElement("shortdescription");
+					myXmlTextWriter.WriteStartElement("longdescription");
 					myXmlTextWriter.WriteAttributeString("Value", mg.CommonDLL.LongDescription);
 					myXmlTextWriter.WriteEndElement();
 				}

@@ -10,6 +10,8 @@ namespace WeltaRia.WindowClassLibrary.Tests
 {
     public class WindowGroupSerializationTests
     {
+        private class Wrapping : AVSAWrapping { }
+
         private readonly ParadigmPlusAppConfig m_oConfig = new ParadigmPlusAppConfig(string.Empty, Path.GetTempPath());
         private readonly VSALibrary m_oLibrary = new VSALibrary();
 
@@ -126,6 +128,21 @@ namespace WeltaRia.WindowClassLibrary.Tests
             Assert.Equal(34f, set.Windows[1].Width);
             Assert.Equal(38f, set.Windows[1].StartX);
             Assert.Single(group.mullWindowGroups);
+        }
+
+        [Fact]
+        public void AMulledUnitsDescriptionsAreSavedUnderTheirOwnNames()
+        {
+            WindowGroup group = MakeGroup(out Windowset set, out Mull mull);
+            set.SetVerticalMull(mull.MullID, 2f, MullTypes.MULL, false);
+            group.mullWindowGroups[0].CommonDLL = new VSACommon { ShortDescription = "Twin", LongDescription = "Twin unit, white and tan" };
+            group.mullWindowGroups[0].WrappingDLL = new Wrapping();
+
+            XmlDocument doc = new XmlDocument();
+            doc.LoadXml(group.GetSerialization(false, false, 1, new PKSerializationParams()));
+            XmlElement grouping = (XmlElement)doc.SelectSingleNode("/windowgroup/windowgroupings/windowgrouping");
+            Assert.Equal("Twin", grouping["shortdescription"].GetAttribute("Value"));
+            Assert.Equal("Twin unit, white and tan", grouping["longdescription"].GetAttribute("Value"));
         }
 
         [Fact]
