@@ -72,6 +72,7 @@ namespace WeltaRia
                         temp = (Mull)mirrormull.Clone();
                     }
                     mirrormull.Value = Value;
+                    mirrormull.Width = Value;
                     mirrormull.CurrentAnswer = null;
                     mirrormull.AnsweredBy = ObjectBaseConstants.AnsweredBy.FLOW;
                     mirrormull.MullValueAnsweredBy = ObjectBaseConstants.AnsweredBy.FLOW;

@@ -131,6 +131,19 @@ namespace WeltaRia.WindowClassLibrary.Tests
         }
 
         [Fact]
+        public void AMirroredMullTakesTheTypedWidthToo()
+        {
+            WindowGroup group = MakeGroup(out Windowset set, out Mull mull);
+            Mull other = new Mull(MullOrientations.Vertical) { MullID = Guid.NewGuid(), Value = 2f, Width = 2f, Height = 48f, MullType = MullTypes.MULL };
+            set.mulls.Add(other);
+
+            set.SetVerticalMull(mull.MullID, 4f, MullTypes.MULL, true);
+
+            Assert.Equal(4f, other.Width);
+            Assert.Equal(32f, set.Windows[0].Width);
+        }
+
+        [Fact]
         public void AMulledUnitsDescriptionsAreSavedUnderTheirOwnNames()
         {
             WindowGroup group = MakeGroup(out Windowset set, out Mull mull);
