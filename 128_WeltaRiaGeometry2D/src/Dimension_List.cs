@@ -42,16 +42,16 @@ namespace WeltaRia.Geometry2D
 		}
 
 		/// <summary>
-		/// Inserts value_list (keyed from one) at key, shifting later entries up. Needs contiguous
+		/// Inserts value_list (keyed from one) at key, replacing the entry there and shifting later entries up. Needs contiguous
 		/// keys from one.
 		/// </summary>
 		public void Add(int key, Dimension_List value_list)
 		{
 			int count = this.Count;
 			Dimension[] array = new Dimension[count - key];
-			for (int i = 1; i < key; i++)
+			for (int i = key + 1; i <= count; i++)
 			{
-				array[i - 1] = this[i];
+				array[i - key - 1] = this[i];
 			}
 			for (int i = 0; i < value_list.Count; i++)
 			{

@@ -172,6 +172,26 @@ namespace WeltaRia.Geometry2D.Tests
         }
 
         [Fact]
+        public void Inserting_a_dimension_run_moves_the_later_dimensions_up()
+        {
+            Dimension Amount(double value) =>
+                new Dimension(0, 0, 0, 0, 0, double.NaN, double.NaN, value, double.NaN, 0, 0, 0, null);
+            var list = new Dimension_List();
+            Dimension first = Amount(1), replaced = Amount(2), third = Amount(3), last = Amount(4);
+            list.Add(1, first); list.Add(2, replaced); list.Add(3, third); list.Add(4, last);
+            var run = new Dimension_List();
+            Dimension a = Amount(5), b = Amount(6);
+            run.Add(1, a); run.Add(2, b);
+            list.Add(2, run);
+            Assert.Equal(5, list.Count);
+            Assert.Same(first, list[1]);
+            Assert.Same(a, list[2]);
+            Assert.Same(b, list[3]);
+            Assert.Same(third, list[4]);
+            Assert.Same(last, list[5]);
+        }
+
+        [Fact]
         public void Picture_places_shapes_by_values_and_by_a_dimension_point()
         {
             var picture = new Picture();
