@@ -414,8 +414,8 @@ namespace WeltaRia.Geometry2D
                 joining_segment = new Segment(segment_1_intersection_point, segment_2_intersection_point);
             }
 
-            // Taken before the removals because Count shrinks as keys are removed. The renumbering
-            // pass below must still visit every key the list had before.
+            // Taken before the removals because Count shrinks as keys are removed. The removals
+            // and the renumbering pass below must still visit every key the list had before.
             int original_segment_list_count = segment_list.Count;
             int current_segment_index;
             // With segment_1 before segment_2, only the keys strictly between them go, so 2 and 5
@@ -423,7 +423,7 @@ namespace WeltaRia.Geometry2D
             // keys below segment_2 and above segment_1 go instead.
             if (segment_1_index <= segment_2_index)
             {
-                for (current_segment_index = 1; current_segment_index <= segment_list.Count; current_segment_index++)
+                for (current_segment_index = 1; current_segment_index <= original_segment_list_count; current_segment_index++)
                 {
                     if (current_segment_index > segment_1_index & current_segment_index < segment_2_index)
                     {
@@ -433,7 +433,7 @@ namespace WeltaRia.Geometry2D
             }
             else
             {
-                for (current_segment_index = 1; current_segment_index <= segment_list.Count; current_segment_index++)
+                for (current_segment_index = 1; current_segment_index <= original_segment_list_count; current_segment_index++)
                 {
                     if (current_segment_index < segment_2_index | current_segment_index > segment_1_index)
                     {
@@ -455,9 +455,9 @@ namespace WeltaRia.Geometry2D
                     new_segment_list.Add(new_segment_index, joining_segment);
                     return_index = new_segment_index;
                 }
-                // Keys removed above are skipped, so the new list has no gaps and starts again at
-                // 1.
-                if (this.segment_list[current_segment_index] != null)
+                // Keys removed above are skipped (Contains, as the indexer wraps Count + 1 to key
+                // 1), so the new list has no gaps and starts again at 1.
+                if (this.segment_list.Contains(current_segment_index))
                 {
                     new_segment_index += 1;
                     new_segment_list.Add(new_segment_index, this.segment_list[current_segment_index]);

@@ -152,6 +152,19 @@ namespace WeltaRia.Geometry2D.Tests
         }
 
         [Fact]
+        public void Join_segments_removes_every_segment_between_the_two()
+        {
+            var shape = Polygon(P(0, 0), P(4, 0), P(5, 2), P(2, 4), P(-1, 2));
+            var last = shape.segment_list[5];
+            int bridge = shape.Join_segments(1, 5, 0.5, 0.5, 0, 0, 1, false);
+            Assert.Equal(2, bridge);
+            Assert.Equal(3, shape.segment_list.Count);
+            Assert.Same(last, shape.segment_list[3]);
+            Near(2, 0, shape.segment_list[2].Get_start_point());
+            Near(-0.5, 1, shape.segment_list[2].Get_end_point());
+        }
+
+        [Fact]
         public void Inserting_a_segment_run_replaces_the_key_and_moves_later_segments_up()
         {
             var list = new Segment_List();
