@@ -498,10 +498,11 @@ namespace WeltaRia.Geometry2D {
 				case segment_types.elliptical_arc:
 					// Chord step; a sweep of pi over 1000 points gives steps of about 0.00314 rad.
 					double angle	  = (end_angle - start_angle) / ellipse_approximation_points; 
-					double temp_angle = start_angle;
+					double temp_angle = end_angle;
 						segment_length	  = 0;
-						// Entry i holds the running length after i chords, so entry 0 is 0 and the
-						// last entry is the total.
+						// Entry i holds the running length after i chords from end_angle, where
+						// Get_proportional_point reads it, so entry 0 is 0 and the last entry is
+						// the total.
 						length_array = new double[ellipse_approximation_points + 1];
 						length_array[0]	  = 0;
 
@@ -512,7 +513,7 @@ namespace WeltaRia.Geometry2D {
 					PointD temp_point_2 = new PointD(0, 0);
 
 					for(int i = 0; i < ellipse_approximation_points; i++) {
-						temp_angle	+= angle;
+						temp_angle	-= angle;
 						temp_point_2.X	= Math.Cos(temp_angle);
 						temp_point_2.Y	= Math.Sin(temp_angle);
 						temp_point_2	= Transform_point(temp_point_2);

@@ -93,6 +93,17 @@ namespace WeltaRia.Geometry2D.Tests
         }
 
         [Fact]
+        public void A_point_along_an_uneven_elliptical_arc_is_measured_from_its_start()
+        {
+            // The upper half of an ellipse 2 wide and 1 high, and its left quarter (from (-2,0) to
+            // the top): half way along the quarter is a quarter of the way along the half.
+            var half = new Segment(P(-2, 0), P(2, 0), Math.PI, 0, 0.5, true);
+            var quarter = new Segment(P(-2, 0), P(0, 1), Math.PI / 2, Math.PI / 2, 0.5, true);
+            PointD expected = half.Get_proportional_point(0.25), actual = quarter.Get_proportional_point(0.5);
+            Assert.True(Calculation.Calculate_distance(expected, actual) < 0.01, expected + " " + actual);
+        }
+
+        [Fact]
         public void Shape_measures_moves_rotates_and_resizes()
         {
             var shape = Rectangle(0, 0, 4, 2);
