@@ -268,12 +268,14 @@ namespace WeltaRia.Geometry2D {
 		/// </summary>
 		/// <returns>A clone of the method caller.</returns>
 		public Segment Clone() {
-			// The clone copies only the matrices, angles and two keep flags; convex_bool, the
-			// ratio and the other keep flags keep their defaults.
+			// The clone copies the matrices, angles, ratio, direction and two keep flags; the other
+			// keep flags keep their defaults.
 			Segment		clone_segment			= new Segment();
 			clone_segment.transformation_matrices = transformation_matrices.Clone();
 			clone_segment.start_angle			= start_angle;
 			clone_segment.end_angle				= end_angle;
+			clone_segment.height_to_width_ratio	= height_to_width_ratio;
+			clone_segment.convex_bool			= convex_bool;
 			clone_segment.keep_ellipse			= keep_ellipse;
 			clone_segment.keep_parallel			= keep_parallel;
 			return		clone_segment;

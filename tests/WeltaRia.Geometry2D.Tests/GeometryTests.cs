@@ -82,6 +82,16 @@ namespace WeltaRia.Geometry2D.Tests
         }
 
         [Fact]
+        public void A_cloned_concave_arc_keeps_its_kind_and_direction()
+        {
+            var arc = new Segment(P(-2, 0), P(2, 0), Math.PI, false);
+            var clone = arc.Clone();
+            Assert.Equal(Segment.segment_types.circular_arc, clone.Get_segment_type());
+            Near(-2, 0, clone.Get_start_point());
+            Near(2, 0, clone.Get_end_point());
+        }
+
+        [Fact]
         public void Circle_and_half_ellipse_measure_their_lengths()
         {
             Assert.Equal(4 * Math.PI, new Segment(P(1, 1), 2).Get_length(), 9);
