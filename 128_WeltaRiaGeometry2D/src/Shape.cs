@@ -43,7 +43,9 @@ namespace WeltaRia.Geometry2D
 
         public Shape Clone()
         {
-            Shape shape = new Shape();
+            // The placing fields are copied as they are; the segments are cloned one by one.
+            Shape shape = (Shape)MemberwiseClone();
+            shape.segment_list = segment_list.Clone();
             return shape;
         }
 

@@ -226,6 +226,29 @@ namespace WeltaRia.Geometry2D.Tests
         }
 
         [Fact]
+        public void Picture_copies_a_run_of_segments_into_another_shape()
+        {
+            var picture = new Picture();
+            var box = Rectangle(0, 0, 4, 2);
+            picture.shape_list.Add(1, box);
+            picture.shape_list.Add(2, Polygon(P(10, 0), P(14, 0), P(14, 2), P(12, 3), P(10, 2)));
+            // The box's top edge (between its sides 2 and 4) takes the other shape's roof (its 3 and 4).
+            picture.dimension_list.Add(1, new Dimension(1, 2, 2, 3, 4, 0, 1, double.NaN, double.NaN, 0, 0, 0, picture));
+            picture.dimension_list.Add(2, new Dimension(1, 1, 1, 2, 4, 1, 0, double.NaN, double.NaN, 0, 0, 0, picture));
+            picture.segment_copy_list.Add(1, new Segment_Copy(picture) { from_dimension_id = 1, replace_dimension_id = 2 });
+
+            picture.Calculate_shape_positions();
+
+            Shape house = picture.shape_list[1];
+            Assert.Equal(5, house.segment_list.Count);
+            Near(4, 2, house.segment_list[3].Get_start_point());
+            Near(2, 3, house.segment_list[3].Get_end_point());
+            Near(0, 2, house.segment_list[4].Get_end_point());
+            Assert.Equal(3, house.Get_height(), 6);
+            Assert.Equal(5, picture.shape_list[2].segment_list.Count);
+        }
+
+        [Fact]
         public void Picture_places_shapes_by_values_and_by_a_dimension_point()
         {
             var picture = new Picture();
