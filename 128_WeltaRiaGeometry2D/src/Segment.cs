@@ -268,12 +268,14 @@ namespace WeltaRia.Geometry2D {
 		/// </summary>
 		/// <returns>A clone of the method caller.</returns>
 		public Segment Clone() {
-			// The clone copies only the matrices, angles and two keep flags; convex_bool, the
-			// ratio and the other keep flags keep their defaults.
+			// The clone copies the matrices, angles, ratio, direction and two keep flags; the other
+			// keep flags keep their defaults.
 			Segment		clone_segment			= new Segment();
 			clone_segment.transformation_matrices = transformation_matrices.Clone();
 			clone_segment.start_angle			= start_angle;
 			clone_segment.end_angle				= end_angle;
+			clone_segment.height_to_width_ratio	= height_to_width_ratio;
+			clone_segment.convex_bool			= convex_bool;
 			clone_segment.keep_ellipse			= keep_ellipse;
 			clone_segment.keep_parallel			= keep_parallel;
 			return		clone_segment;
@@ -498,10 +500,11 @@ namespace WeltaRia.Geometry2D {
 				case segment_types.elliptical_arc:
 					// Chord step; a sweep of pi over 1000 points gives steps of about 0.00314 rad.
 					double angle	  = (end_angle - start_angle) / ellipse_approximation_points; 
-					double temp_angle = start_angle;
+					double temp_angle = end_angle;
 						segment_length	  = 0;
-						// Entry i holds the running length after i chords, so entry 0 is 0 and the
-						// last entry is the total.
+						// Entry i holds the running length after i chords from end_angle, where
+						// Get_proportional_point reads it, so entry 0 is 0 and the last entry is
+						// the total.
 						length_array = new double[ellipse_approximation_points + 1];
 						length_array[0]	  = 0;
 
@@ -512,7 +515,7 @@ namespace WeltaRia.Geometry2D {
 					PointD temp_point_2 = new PointD(0, 0);
 
 					for(int i = 0; i < ellipse_approximation_points; i++) {
-						temp_angle	+= angle;
+						temp_angle	-= angle;
 						temp_point_2.X	= Math.Cos(temp_angle);
 						temp_point_2.Y	= Math.Sin(temp_angle);
 						temp_point_2	= Transform_point(temp_point_2);

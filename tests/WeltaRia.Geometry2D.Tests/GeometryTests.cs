@@ -82,6 +82,16 @@ namespace WeltaRia.Geometry2D.Tests
         }
 
         [Fact]
+        public void A_cloned_concave_arc_keeps_its_kind_and_direction()
+        {
+            var arc = new Segment(P(-2, 0), P(2, 0), Math.PI, false);
+            var clone = arc.Clone();
+            Assert.Equal(Segment.segment_types.circular_arc, clone.Get_segment_type());
+            Near(-2, 0, clone.Get_start_point());
+            Near(2, 0, clone.Get_end_point());
+        }
+
+        [Fact]
         public void Circle_and_half_ellipse_measure_their_lengths()
         {
             Assert.Equal(4 * Math.PI, new Segment(P(1, 1), 2).Get_length(), 9);
@@ -90,6 +100,17 @@ namespace WeltaRia.Geometry2D.Tests
             Assert.Equal(Segment.segment_types.elliptical_arc, ellipse.Get_segment_type());
             Assert.Equal(4.8442, ellipse.Get_length(), 3);
             Near(0, 1, ellipse.Get_proportional_point(0.5));
+        }
+
+        [Fact]
+        public void A_point_along_an_uneven_elliptical_arc_is_measured_from_its_start()
+        {
+            // The upper half of an ellipse 2 wide and 1 high, and its left quarter (from (-2,0) to
+            // the top): half way along the quarter is a quarter of the way along the half.
+            var half = new Segment(P(-2, 0), P(2, 0), Math.PI, 0, 0.5, true);
+            var quarter = new Segment(P(-2, 0), P(0, 1), Math.PI / 2, Math.PI / 2, 0.5, true);
+            PointD expected = half.Get_proportional_point(0.25), actual = quarter.Get_proportional_point(0.5);
+            Assert.True(Calculation.Calculate_distance(expected, actual) < 0.01, expected + " " + actual);
         }
 
         [Fact]
@@ -152,6 +173,19 @@ namespace WeltaRia.Geometry2D.Tests
         }
 
         [Fact]
+        public void Join_segments_removes_every_segment_between_the_two()
+        {
+            var shape = Polygon(P(0, 0), P(4, 0), P(5, 2), P(2, 4), P(-1, 2));
+            var last = shape.segment_list[5];
+            int bridge = shape.Join_segments(1, 5, 0.5, 0.5, 0, 0, 1, false);
+            Assert.Equal(2, bridge);
+            Assert.Equal(3, shape.segment_list.Count);
+            Assert.Same(last, shape.segment_list[3]);
+            Near(2, 0, shape.segment_list[2].Get_start_point());
+            Near(-0.5, 1, shape.segment_list[2].Get_end_point());
+        }
+
+        [Fact]
         public void Inserting_a_segment_run_replaces_the_key_and_moves_later_segments_up()
         {
             var list = new Segment_List();
@@ -169,6 +203,49 @@ namespace WeltaRia.Geometry2D.Tests
             Assert.Same(a, list[2]);
             Assert.Same(b, list[3]);
             Assert.Same(last, list[4]);
+        }
+
+        [Fact]
+        public void Inserting_a_dimension_run_moves_the_later_dimensions_up()
+        {
+            Dimension Amount(double value) =>
+                new Dimension(0, 0, 0, 0, 0, double.NaN, double.NaN, value, double.NaN, 0, 0, 0, null);
+            var list = new Dimension_List();
+            Dimension first = Amount(1), replaced = Amount(2), third = Amount(3), last = Amount(4);
+            list.Add(1, first); list.Add(2, replaced); list.Add(3, third); list.Add(4, last);
+            var run = new Dimension_List();
+            Dimension a = Amount(5), b = Amount(6);
+            run.Add(1, a); run.Add(2, b);
+            list.Add(2, run);
+            Assert.Equal(5, list.Count);
+            Assert.Same(first, list[1]);
+            Assert.Same(a, list[2]);
+            Assert.Same(b, list[3]);
+            Assert.Same(third, list[4]);
+            Assert.Same(last, list[5]);
+        }
+
+        [Fact]
+        public void Picture_copies_a_run_of_segments_into_another_shape()
+        {
+            var picture = new Picture();
+            var box = Rectangle(0, 0, 4, 2);
+            picture.shape_list.Add(1, box);
+            picture.shape_list.Add(2, Polygon(P(10, 0), P(14, 0), P(14, 2), P(12, 3), P(10, 2)));
+            // The box's top edge (between its sides 2 and 4) takes the other shape's roof (its 3 and 4).
+            picture.dimension_list.Add(1, new Dimension(1, 2, 2, 3, 4, 0, 1, double.NaN, double.NaN, 0, 0, 0, picture));
+            picture.dimension_list.Add(2, new Dimension(1, 1, 1, 2, 4, 1, 0, double.NaN, double.NaN, 0, 0, 0, picture));
+            picture.segment_copy_list.Add(1, new Segment_Copy(picture) { from_dimension_id = 1, replace_dimension_id = 2 });
+
+            picture.Calculate_shape_positions();
+
+            Shape house = picture.shape_list[1];
+            Assert.Equal(5, house.segment_list.Count);
+            Near(4, 2, house.segment_list[3].Get_start_point());
+            Near(2, 3, house.segment_list[3].Get_end_point());
+            Near(0, 2, house.segment_list[4].Get_end_point());
+            Assert.Equal(3, house.Get_height(), 6);
+            Assert.Equal(5, picture.shape_list[2].segment_list.Count);
         }
 
         [Fact]
