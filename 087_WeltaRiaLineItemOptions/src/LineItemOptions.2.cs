@@ -1094,7 +1094,7 @@ namespace WeltaRia.LineItemOptions
                         if (childNode.SelectSingleNode("displayname") != null)
                         {
                             string strValue = childNode.SelectSingleNode("displayname").Attributes[0].Value;
-                            AddLineItemOption(windowSetNumber, windowNumber, 0, "Grille Application", "Grille Type", strValue, windowLI.LineItemID, lineItemOptions, Guid.Empty, Guid.Empty, windowSetID, 1, 0, subUnitNumber, string.Empty, string.Empty, string.Empty, quoteStatus);
+                            AddLineItemOption(windowSetNumber, windowNumber, 0, "Grille Application", "Grille Type", strValue, windowLI.LineItemID, lineItemOptions, Guid.Empty, Guid.Empty, windowSetID, 1, 0, 0, subUnitNumber, string.Empty, string.Empty, string.Empty, quoteStatus);
                         }
 
                         AddQuestions(childNode, "Grille Application", windowSetNumber, windowNumber, 0, windowLI.LineItemID, lineItemOptions, windowSetID, 1, 0, optionsConfig, subUnitNumber, BackendQuestionType.GrilleApp, BrandParadigmPlusVersionDatabaseInfo, quoteStatus);
@@ -1110,7 +1110,7 @@ namespace WeltaRia.LineItemOptions
                         if (childNode.SelectSingleNode("displayname") != null)
                         {
                             string strDisplayName = childNode.SelectSingleNode("displayname").Attributes[0].Value;
-                            AddLineItemOption(windowSetNumber, windowNumber, 0, "Grille Pattern", "Grille Pattern", strDisplayName, windowLI.LineItemID, lineItemOptions, Guid.Empty, Guid.Empty, windowSetID, 1, 0, subUnitNumber, string.Empty, string.Empty, string.Empty, quoteStatus);
+                            AddLineItemOption(windowSetNumber, windowNumber, 0, "Grille Pattern", "Grille Pattern", strDisplayName, windowLI.LineItemID, lineItemOptions, Guid.Empty, Guid.Empty, windowSetID, 1, 0, 0, subUnitNumber, string.Empty, string.Empty, string.Empty, quoteStatus);
                         }
 
                         XmlNode grillebarNodes = childNode.SelectSingleNode("grillebars");
@@ -1741,14 +1741,8 @@ namespace WeltaRia.LineItemOptions
             double endX = System.Convert.ToDouble(grillebar.SelectSingleNode("drawendx").Attributes[0].Value);
             double endY = System.Convert.ToDouble(grillebar.SelectSingleNode("drawendy").Attributes[0].Value);
 
-            // The half-length is shifted by the start only when positive. A bar with zero length
-            // in an axis keeps midpoint 0 on that axis instead of its start coordinate.
-            double middleX = (endX - startX) / 2;
-            if (middleX > 0)
-                middleX += startX;
-            double middleY = (endY - startY) / 2;
-            if (middleY > 0)
-                middleY += startY;
+            double middleX = (startX + endX) / 2;
+            double middleY = (startY + endY) / 2;
 
             foreach (GlassData glass in glasses)
             {
