@@ -31,13 +31,18 @@ namespace WeltaRia.LineItemOptions.Tests
                 table.Rows.Cast<DataRow>().Where(r => (string)r["QuestionGroup"] == "Window Data").Select(r => r["question"] + "=" + r["answer"]));
         }
 
-        static List<DataRow> Run(string window, string attributes)
+        /// <summary>Runs one grouping that owns every window of the given window sets (each window's inner XML).</summary>
+        static List<DataRow> Run(string attributes, params string[][] sets)
         {
-            Guid lineItem = Guid.NewGuid(), id = Guid.NewGuid();
+            Guid lineItem = Guid.NewGuid();
+            List<Guid> ids = sets.SelectMany(set => set).Select(w => Guid.NewGuid()).ToList();
+            int next = 0;
             XmlDocument doc = new XmlDocument();
-            doc.LoadXml("<unitconfiguration><windowgroupings><windowgrouping><id Value='" + lineItem + "'/><windows><window><id Value='" + id + "'/></window></windows></windowgrouping></windowgroupings>" +
-                "<windowsets><windowset><id Value='" + Guid.NewGuid() + "'/><wsname Value='WS'/><wsdisplayname Value='Set'/><wsid Value='7'/>" +
-                "<windows><window><id Value='" + id + "'/>" + window + "</window></windows></windowset></windowsets></unitconfiguration>");
+            doc.LoadXml("<unitconfiguration><windowgroupings><windowgrouping><id Value='" + lineItem + "'/><windows>" +
+                string.Concat(ids.Select(id => "<window><id Value='" + id + "'/></window>")) + "</windows></windowgrouping></windowgroupings><windowsets>" +
+                string.Concat(sets.Select(set => "<windowset><id Value='" + Guid.NewGuid() + "'/><wsname Value='WS'/><wsdisplayname Value='Set'/><wsid Value='7'/><windows>" +
+                    string.Concat(set.Select(w => "<window><id Value='" + ids[next++] + "'/>" + w + "</window>")) + "</windows></windowset>")) +
+                "</windowsets></unitconfiguration>");
             LineItemOptionsConfig config = new LineItemOptionsConfig(null, true, false);
             XmlDocument configXml = new XmlDocument();
             configXml.LoadXml("<LineItemOptionsConfiguration " + attributes + "/>");
@@ -52,9 +57,8 @@ namespace WeltaRia.LineItemOptions.Tests
         public void AGrilleBarTakesThePaneThatHoldsItsMidpoint()
         {
             string pane = "<glass><startx Value='{0}'/><starty Value='0'/><width Value='10'/><height Value='20'/></glass>";
-            List<DataRow> rows = Run("<glasses>" + string.Format(pane, 0) + string.Format(pane, 10) + "</glasses><grillepattern><grillebars><grillebar>" +
-                "<grillebartype Value='V'/><drawstartx Value='15'/><drawstarty Value='0'/><drawendx Value='15'/><drawendy Value='20'/></grillebar></grillebars></grillepattern>",
-                "IncludeGrillePatternData='true'");
+            List<DataRow> rows = Run("IncludeGrillePatternData='true'", new[] { "<glasses>" + string.Format(pane, 0) + string.Format(pane, 10) + "</glasses><grillepattern><grillebars><grillebar>" +
+                "<grillebartype Value='V'/><drawstartx Value='15'/><drawstarty Value='0'/><drawendx Value='15'/><drawendy Value='20'/></grillebar></grillebars></grillepattern>" });
 
             Assert.All(rows.Where(r => (string)r["QuestionGroup"] == "Grille Bar"), r => Assert.Equal(2, r["glassNumber"]));
         }
@@ -62,12 +66,23 @@ namespace WeltaRia.LineItemOptions.Tests
         [Fact]
         public void ASubunitsGrilleTypeIsWrittenUnderItsSubunitNumberNotAsAMull()
         {
-            List<DataRow> rows = Run("<subunits><subunit><grilleapp><displayname Value='Colonial'/></grilleapp></subunit></subunits>",
-                "IncludeSubUnitData='true' IncludeGrilleApplicationData='true'");
+            List<DataRow> rows = Run("IncludeSubUnitData='true' IncludeGrilleApplicationData='true'",
+                new[] { "<subunits><subunit><grilleapp><displayname Value='Colonial'/></grilleapp></subunit></subunits>" });
 
             DataRow row = Assert.Single(rows, r => (string)r["question"] == "Grille Type");
             Assert.Equal(1, row["SubUnitNumber"]);
             Assert.Equal(DBNull.Value, row["MullNumber"]);
+        }
+
+        [Fact]
+        public void UnitsSideBySideInASetAreLeftAndRightAndAUnitOfTheNextSetOverlappingOneIsLinkedToItOnly()
+        {
+            string unit = "<startx Value='{0}'/><width Value='10'/>";
+            List<DataRow> rows = Run("IncludeUnitRelationshipsData='true'",
+                new[] { string.Format(unit, 0), string.Format(unit, 10) }, new[] { string.Format(unit, 15) });
+
+            Assert.Equal(new[] { "1 Right Relationship=2", "2 Left Relationship=1", "2 Top Relationship=3", "3 Bottom Relationship=2" },
+                rows.Where(r => (string)r["QuestionGroup"] == "Unit Relationships").Select(r => r["WindowNumber"] + " " + r["question"] + "=" + r["answer"]));
         }
     }
 }
