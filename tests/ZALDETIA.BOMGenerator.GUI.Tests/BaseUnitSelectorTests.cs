@@ -24,5 +24,27 @@ namespace ZALDETIA.BOMGenerator.GUI.Tests
                 Assert.Equal(new[] { "1" }, selector.CurrentFilteredBaseUnits.Select(u => u.ID));
             }
         }
+
+        /// <summary>
+        /// Add is offered only while no unit has exactly the criteria typed: a short description that only
+        /// part of a unit's holds still lets a new unit be added.
+        /// </summary>
+        [Fact]
+        public void AddIsOfferedOnlyWhileNoUnitHasExactlyTheCriteria()
+        {
+            using (BaseUnitSelector selector = new BaseUnitSelector())
+            {
+                selector.AvailableBaseUnits.Add(new BaseUnit { ID = "1", ShortDescription = "Front Door" });
+                Control add = selector.Controls.Find("btnAdd", true)[0];
+                foreach (var typed in new[] { new { Text = "Door", Offered = true }, new { Text = "Front Door", Offered = false } })
+                {
+                    selector.Controls.Find("tbxShortDescription", true)[0].Text = typed.Text;
+                    selector.SetAvailableCriteria(new AssemblyList(), new RoutingCodeList(), new InstructionList(), new PartList(), new InstructionList());
+
+                    Assert.Equal(new[] { "1" }, selector.CurrentFilteredBaseUnits.Select(u => u.ID));
+                    Assert.Equal(typed.Offered, add.Enabled);
+                }
+            }
+        }
     }
 }

@@ -87,5 +87,36 @@ namespace ZALDETIA.BOMGenerator.GUI.Tests
                 Assert.All(saved, l => Assert.Equal(RuleLookupTypes.Range, l.LookupType));
             }
         }
+
+        /// <summary>
+        /// A save reads the ranges in order: a row whose min or max lies inside the row before it is refused with
+        /// a message, its cells turn red and nothing is written.
+        /// </summary>
+        [Fact]
+        public void OverlappingRangesAreRefusedAndNothingIsSaved()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetWindowDimensions"] = new List<Question>();
+
+            using (var form = new FormEditRangeLookups())
+            {
+                form.Initialize(null, EditorMemory.Editor(dataAccess));
+                form.Show();
+                form.GetType().GetMethod("btnRangeAdd_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { null, null });
+                Field<TextBox>(form, "tbxRangeName").Text = "Widths";
+                var records = Field<DataGridView>(form, "dgvRangeRecords");
+                records.Rows.Add(0.0, 10.0, "A");
+                records.Rows.Add(5.0, 15.0, "B");
+
+                bool saved = true;
+                string said = MessageBoxCloser.Run(() => saved = (bool)form.GetType().GetMethod("Save", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, null));
+
+                Assert.False(saved);
+                Assert.Equal("Ranges can't overlap and must be in order.", said);
+                Assert.Equal(System.Drawing.Color.Red, records.Rows[1].Cells[0].Style.BackColor);
+                Assert.Equal(System.Drawing.Color.White, records.Rows[0].Cells[0].Style.BackColor);
+                Assert.DoesNotContain(dataAccess.Calls, c => c.MethodName == "AddDimAttrPricingGroup" || c.MethodName == "AddRuleLookupTable");
+            }
+        }
     }
 }

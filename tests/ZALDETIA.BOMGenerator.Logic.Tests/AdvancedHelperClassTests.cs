@@ -75,5 +75,51 @@ namespace ZALDETIA.BOMGenerator.Logic.Tests
             Assert.Equal(BOMRuleTargetTypesFlags.Mull, HelperRoutines.GetBOMRuleTargetType(BaseUnitTypes.Mull));
             Assert.Throws<Exception>(() => HelperRoutines.GetBOMRuleTargetType(BaseUnitTypes.SeriesTemplate));
         }
+
+        /// <summary>
+        /// Units and assemblies are read from the helper's cached tables: a unit's description type ID maps
+        /// back to its type (ProductTypeTemplate stands as 'ProductTemplate', both ways), NULL template IDs
+        /// stay empty, and an assembly takes its parent chain, stopping at a row that names itself.
+        /// </summary>
+        [Fact]
+        public void CachedRowsGiveUnitsTheirStoredTypeAndAssembliesTheirParents()
+        {
+            AdvancedHelperClass helper = new AdvancedHelperClass(new PKToolsConfig(PKToolsConfig.PKTools.BOMGenerator));
+            Cache(helper, "oBaseUnitTypesDataSet", "sdt_ID,sdt_Name", new object[] { 1, "Window" }, new object[] { 5, "ProductTemplate" });
+            Cache(helper, "oBaseUnitDataSet", "sd_ID,sd_ShortDescription,sd_Series,sd_ProductType,sd_Shape,sd_ProductConfiguration,sd_BaseProductType,sd_SubUnitType,sd_DescriptionTypeID,sd_SeriesID,sd_ProductTypeID,sd_ShapeID,sd_BaseProductTypeID,sd_ProductConfigurationID,sd_SubUnitTypeID",
+                new object[] { 4, "", "", "Casement", "", "", "", "", 5, DBNull.Value, 7, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value });
+            Cache(helper, "oAssemblyTypesDataSet", "at_ID,at_Name,at_EnumerationIndex", new object[] { 3, "Frame", 2 });
+            Cache(helper, "oAssembliesDataSet", "asm_ID,asm_Name,asm_AssemblyOrder,asm_AssemblyTypeID,asm_ParentAssemblyID",
+                new object[] { 1, "Frame", 1, 3, 1 }, new object[] { 2, "Head", 2, 3, 1 });
+
+            BaseUnit unit = helper.GetBaseUnit("4");
+            Assert.Equal(BaseUnitTypes.ProductTypeTemplate, unit.Type);
+            Assert.Equal(5, helper.GetBaseUnitTypeID(unit.Type));
+            Assert.Equal("Casement", unit.ProductType);
+            Assert.Null(unit.SeriesID);
+            Assert.Equal(7, unit.ProductTypeID);
+
+            Assembly head = helper.GetAssembly("2");
+            Assert.Equal("Frame", head.AssemblyType.Name);
+            Assert.Equal(2, head.AssemblyType.EnumIndex);
+            Assert.Equal("Frame", head.ParentAssembly.Name);
+            Assert.Null(head.ParentAssembly.ParentAssembly);
+        }
+
+        private static void Cache(AdvancedHelperClass helper, string field, string columns, params object[][] rows)
+        {
+            System.Data.DataTable table = new System.Data.DataTable();
+            foreach (string column in columns.Split(','))
+            {
+                table.Columns.Add(column, rows[0][table.Columns.Count] is int ? typeof(int) : typeof(string));
+            }
+            foreach (object[] row in rows)
+            {
+                table.Rows.Add(row);
+            }
+            System.Data.DataSet set = new System.Data.DataSet();
+            set.Tables.Add(table);
+            typeof(AdvancedHelperClass).GetField(field, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).SetValue(helper, set);
+        }
     }
 }
