@@ -608,14 +608,6 @@ namespace WeltaRia.PKTestHarness
                     {
                         lineItemMasterContainer.SubTotalDealerPrice += oLI.DealerExtendedPrice;
                         lineItemMasterContainer.TotalDealerPrice += oLI.DealerExtendedPrice;
-                        // Dealer H, misc, S/H and both dealer taxes are added again for every line
-                        // item, not once per quote. With three line items, each of these
-                        // quote-level amounts is counted three times in TotalDealerPrice.
-                        lineItemMasterContainer.TotalDealerPrice += lineItemMasterContainer.TotalDealerH;
-                        lineItemMasterContainer.TotalDealerPrice += lineItemMasterContainer.TotalDealerMiscl;
-                        lineItemMasterContainer.TotalDealerPrice += lineItemMasterContainer.TotalDealerSH;
-                        lineItemMasterContainer.TotalDealerPrice += lineItemMasterContainer.TotalDealerTax1;
-                        lineItemMasterContainer.TotalDealerPrice += lineItemMasterContainer.TotalDealerTax2;
                     }
                     if (bManufacturerPrice)
                     {
@@ -636,6 +628,12 @@ namespace WeltaRia.PKTestHarness
 			if (bDealerPrice)
 			{
 				lineItemMasterContainer.SubTotalDealerPrice += oQuote.SetupCharges.GetDealerPrice();
+				// Dealer H, misc, S/H and both dealer taxes are the quote's totals: added once, as freight, labor and tax are to the customer total.
+				lineItemMasterContainer.TotalDealerPrice += lineItemMasterContainer.TotalDealerH;
+				lineItemMasterContainer.TotalDealerPrice += lineItemMasterContainer.TotalDealerMiscl;
+				lineItemMasterContainer.TotalDealerPrice += lineItemMasterContainer.TotalDealerSH;
+				lineItemMasterContainer.TotalDealerPrice += lineItemMasterContainer.TotalDealerTax1;
+				lineItemMasterContainer.TotalDealerPrice += lineItemMasterContainer.TotalDealerTax2;
 				lineItemMasterContainer.TotalDealerPrice += oQuote.SetupCharges.GetDealerPrice();
 			}
 			if (bManufacturerPrice)

@@ -59,6 +59,34 @@ namespace PKTestHarness.Tests
         }
 
         [Fact]
+        public void TheDealerTotalTakesTheQuotesDealerChargesOnce()
+        {
+            Lines()[0].LineItems[0].DealerMisc = 5;
+            Click("CopyItemButton");
+            var totals = (ZALDETIA.Controls.LineItemControl.LineItemMasterContainer)typeof(FormNewTestHarness).GetField("lineItemMasterContainer", Private).GetValue(m_oForm);
+            Assert.True(totals.TotalDealerMiscl >= 5);
+            Assert.Equal(totals.SubTotalDealerPrice + totals.TotalDealerTax1 + totals.TotalDealerTax2 + totals.TotalDealerSH + totals.TotalDealerH + totals.TotalDealerMiscl, totals.TotalDealerPrice, 6);
+        }
+
+        [Fact]
+        public void DiscountShowsEachVisibleDiscountWithItsShareOfTheListPrice()
+        {
+            clsLineItem item = Lines()[0].LineItems[0];
+            item.ListPrice = 200;
+            item.Discounts.Add(new clsNameValueVisible("Promo", "5", true));
+            item.Discounts.Add(new clsNameValueVisible("Hidden", "7", false));
+            var shown = new List<string>();
+            var menuItem = (ToolStripItem)typeof(FormNewTestHarness).GetField("DiscountButton", Private).GetValue(m_oForm);
+            MessageBoxCloser.Answer(() => menuItem.PerformClick(), f =>
+            {
+                var props = (ZALDETIA.Controls.PropControl.PropControl)f.Controls.Find("propControl1", true).Single();
+                shown.AddRange(props.Categories[0].AttributePropItems.Select(a => a.Name + "=" + a.Value));
+                return DialogResult.OK;
+            });
+            Assert.Equal(new[] { "Promo ( 2.5% ) =5" }, shown);
+        }
+
+        [Fact]
         public void DeleteRemovesTheLineOnceAgreedTo()
         {
             Assert.Equal(new[] { "Delete the selected line?" }, Click("DeleteItemButton", DialogResult.Cancel));
