@@ -69,6 +69,23 @@ namespace PKTestHarness.Tests
         }
 
         [Fact]
+        public void TheCustomerTotalTakesEachLineItemsFreightLaborAndTaxOnItsExtendedPrice()
+        {
+            clsLineItem item = Lines()[0].LineItems[0];
+            item.CustomerPrice = 100;
+            item.Quantity = 2;
+            item.FreightPct = 0.25f;
+            item.FreightCharge = 5;
+            item.FreightTaxable = true;
+            item.LaborBucketAmt = 3;
+            item.Tax1 = 0.125;
+            var totals = (ZALDETIA.Controls.LineItemControl.LineItemMasterContainer)typeof(FormNewTestHarness).GetField("lineItemMasterContainer", Private).GetValue(m_oForm);
+            totals.ContextMenu.MenuItems[0].PerformClick();
+            Assert.Equal(new[] { 60.0, 6.0, 32.5 }, new[] { totals.TotalFreight, totals.TotalLabor, totals.TotalSalesTax });
+            Assert.Equal(totals.SubTotalCustomerPrice + 98.5, totals.TotalCustomerPrice, 6);
+        }
+
+        [Fact]
         public void DiscountShowsEachVisibleDiscountWithItsShareOfTheListPrice()
         {
             clsLineItem item = Lines()[0].LineItems[0];
