@@ -496,38 +496,38 @@ Partial Public Class Pricing_JK_2021
 
         'Initial Calculations
         'calculate next largest overall BS per foot
-        dCalculateNextLargestBSPerFt = CustomValue("CalculateNextLargestBSPerFt", oCommon, oWindow)
-        dNextLargestOverallBoxSizePerFt = CustomValue("CalculateNextLargestOverallBSPerFt", oCommon, oWindow)
-        dCalculateBoxSizePerFt = CustomValue("CalculateBoxSizePerFt", oCommon, oWindow)
-        dSMGOverallBoxSizePerFt = CustomValue("CalculateSMGOverallBoxSizePerFt", oCommon, oWindow)
-        dOverallMultiWideBoxSizePerFt = CustomValue("CalculateOverallMultiWideBoxSizePerFt", oCommon, oWindow)
+        dCalculateNextLargestBSPerFt = CSSharedFunctions.CustomValue("CalculateNextLargestBSPerFt", oCommon, oWindow)
+        dNextLargestOverallBoxSizePerFt = CSSharedFunctions.CustomValue("CalculateNextLargestOverallBSPerFt", oCommon, oWindow)
+        dCalculateBoxSizePerFt = CSSharedFunctions.CustomValue("CalculateBoxSizePerFt", oCommon, oWindow)
+        dSMGOverallBoxSizePerFt = CSSharedFunctions.CustomValue("CalculateSMGOverallBoxSizePerFt", oCommon, oWindow)
+        dOverallMultiWideBoxSizePerFt = CSSharedFunctions.CustomValue("CalculateOverallMultiWideBoxSizePerFt", oCommon, oWindow)
         'calculate overall RO per foot
-        dSMGOverallRoughOpeningPerFt = CustomValue("CalculateOverallROPerFtDH", oCommon, oWindow)
+        dSMGOverallRoughOpeningPerFt = CSSharedFunctions.CustomValue("CalculateOverallROPerFtDH", oCommon, oWindow)
         'calculate the next largest RO per Foot
-        dCalculateNextLargestROPerFtDH = CustomValue("CalculateNextLargestROPerFtDH2", oCommon, oWindow)
-        dROPerFtMDH = CustomValue("CalculateROPerFtMDH", oCommon, oWindow)
-        dNextLargestROPerFtMDH = CustomValue("CalculateNextLargestROPerFtMDH", oCommon, oWindow)
-        dRoughOpeningPerFt4Sides = CustomValue("CalculateRoughOpeningPerFt4Sides", oCommon, oWindow)
-        dSMGOverallRoughOpeningPerFt4Sides = CustomValue("CalculateSMGOverallRoughOpeningPerFt4Sides", oCommon, oWindow)
-        dSMGOverallRoughOpeningPerFt3Sides = CustomValue("CalculateSMGOverallRoughOpeningPerFt3Sides", oCommon, oWindow)
-        dSingleBoxPerFtSL = CustomValue("CalculateSingleBoxPerFtSL", oCommon, oWindow)
-        dCalculateNextLargestBoxSizePerFt3Sides = CustomValue("CalculateNextLargestBoxSizePerFt3Sides", oCommon, oWindow)
-        dSMGOverallROWidth = CustomValue("GetSMGOverallROWidth", oCommon, oWindow)
-        dSMGOverallROHeight = CustomValue("GetSMGOverallROHeight", oCommon, oWindow)
+        dCalculateNextLargestROPerFtDH = CSSharedFunctions.CustomValue("CalculateNextLargestROPerFtDH2", oCommon, oWindow)
+        dROPerFtMDH = CSSharedFunctions.CustomValue("CalculateROPerFtMDH", oCommon, oWindow)
+        dNextLargestROPerFtMDH = CSSharedFunctions.CustomValue("CalculateNextLargestROPerFtMDH", oCommon, oWindow)
+        dRoughOpeningPerFt4Sides = CSSharedFunctions.CustomValue("CalculateRoughOpeningPerFt4Sides", oCommon, oWindow)
+        dSMGOverallRoughOpeningPerFt4Sides = CSSharedFunctions.CustomValue("CalculateSMGOverallRoughOpeningPerFt4Sides", oCommon, oWindow)
+        dSMGOverallRoughOpeningPerFt3Sides = CSSharedFunctions.CustomValue("CalculateSMGOverallRoughOpeningPerFt3Sides", oCommon, oWindow)
+        dSingleBoxPerFtSL = CSSharedFunctions.CustomValue("CalculateSingleBoxPerFtSL", oCommon, oWindow)
+        dCalculateNextLargestBoxSizePerFt3Sides = CSSharedFunctions.CustomValue("CalculateNextLargestBoxSizePerFt3Sides", oCommon, oWindow)
+        dSMGOverallROWidth = CSSharedFunctions.CustomValue("GetSMGOverallROWidth", oCommon, oWindow)
+        dSMGOverallROHeight = CSSharedFunctions.CustomValue("GetSMGOverallROHeight", oCommon, oWindow)
         'calculate total rough opening width
-        dRoughOpeningWidth = CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
+        dRoughOpeningWidth = CSSharedFunctions.CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
         'calculate total rough opening height
-        dRoughOpeningHeight = CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
+        dRoughOpeningHeight = CSSharedFunctions.CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
         'calculate the next largest BS width
-        dNextLargestBSWidth = CustomValue("GetNextLargestBSWidth", oCommon, oWindow)
+        dNextLargestBSWidth = CSSharedFunctions.CustomValue("GetNextLargestBSWidth", oCommon, oWindow)
         'calculating the next largest BS Height
-        dNextLargestBSHeight = CustomValue("GetNextLargestBSHeight", oCommon, oWindow)
-        dNextLargestOverallBSWidth = CustomValue("GetNextLargestOverallBSWidth", oCommon, oWindow)
-        dNextLargestOverallBSHeight = CustomValue("GetNextLargestOverallBSHeight", oCommon, oWindow)
-        dSMGOverallBSWidth = CustomValue("GetSMGOverallBSWidth", oCommon, oWindow)
-        dSMGOverallBSHeight = CustomValue("GetSMGOverallBSHeight", oCommon, oWindow)
-        dSMGMullBoxWidth = CustomValue("CalculateSMGMullBoxWidth", oCommon, oWindow)
-        dSMGMullBoxHeight = CustomValue("CalculateSMGMullBoxHeight", oCommon, oWindow)
+        dNextLargestBSHeight = CSSharedFunctions.CustomValue("GetNextLargestBSHeight", oCommon, oWindow)
+        dNextLargestOverallBSWidth = CSSharedFunctions.CustomValue("GetNextLargestOverallBSWidth", oCommon, oWindow)
+        dNextLargestOverallBSHeight = CSSharedFunctions.CustomValue("GetNextLargestOverallBSHeight", oCommon, oWindow)
+        dSMGOverallBSWidth = CSSharedFunctions.CustomValue("GetSMGOverallBSWidth", oCommon, oWindow)
+        dSMGOverallBSHeight = CSSharedFunctions.CustomValue("GetSMGOverallBSHeight", oCommon, oWindow)
+        dSMGMullBoxWidth = CSSharedFunctions.CustomValue("CalculateSMGMullBoxWidth", oCommon, oWindow)
+        dSMGMullBoxHeight = CSSharedFunctions.CustomValue("CalculateSMGMullBoxHeight", oCommon, oWindow)
 
         'This needs to stay at the top... very important for Casement
         dCasementBoxSizeNormExt = 0
@@ -1321,7 +1321,7 @@ Partial Public Class Pricing_JK_2021
             'Multi-slide
             If bIsMultiSlide And dJambBuildUp > 0 Then
                 ' The overall width is taken from the top window.
-                dSMGOverallUDWidth = CustomValue("GetSMGOverallUDWidth", oCommon, wintemp)
+                dSMGOverallUDWidth = CSSharedFunctions.CustomValue("GetSMGOverallUDWidth", oCommon, wintemp)
                 ' Width plus two heights in feet, rounded up to 0.05. For example, 144 wide and 96
                 ' high give 336 / 12 = 28.
                 dMultiSlidePerFt = MathHelpers.Round((dSMGOverallUDWidth + oWindow.Height * 2) / 12, 0.05, GeneralMath.RoundDirection.Up)
@@ -1936,7 +1936,7 @@ Partial Public Class Pricing_JK_2021
             ' here.
             bIsBowBay = CC_IsBowBay(wintemp)
             bIsStandardRoundTopFrame = CC_IsStandardRoundTop(wintemp)
-            dCustomSpeciesAddOn = CustomValue("ReturnCustomSpeciesAddonPrice", oCommon, oWindow)
+            dCustomSpeciesAddOn = CSSharedFunctions.CustomValue("ReturnCustomSpeciesAddonPrice", oCommon, oWindow)
             ' Unfinished and blank finishes, bow-bay top units, Forgent units and the Glastra
             ' model all skip the multiplier.
             If Not (sExtensionJambFinish = "Unfinished" Or sExtensionJambFinish = "") And Not bIsBowBay And Not (bIsForgent Or sModel = "Complementary Forgent - Glastra") Then

@@ -287,13 +287,13 @@ Partial Public Class Pricing_JK_2021 : Inherits VSAPKLibrary
 
         mmullwidth = 0
         'Unit Configuration custom Value id#29
-        mmullwidth = CustomValue("CalculateSMGMullBoxWidth", oCommon, oWindow)
+        mmullwidth = CSSharedFunctions.CustomValue("CalculateSMGMullBoxWidth", oCommon, oWindow)
         'Unit Configuration custom Value id#28
-        mmullheight = CustomValue("CalculateSMGMullBoxHeight", oCommon, oWindow)
+        mmullheight = CSSharedFunctions.CustomValue("CalculateSMGMullBoxHeight", oCommon, oWindow)
         'Unit Configuration custom Value id#32
-        mwidth = CustomValue("GetSMGOverallBSWidth", oCommon, oWindow)
+        mwidth = CSSharedFunctions.CustomValue("GetSMGOverallBSWidth", oCommon, oWindow)
         'Unit Configuration custom Value id#31
-        mheight = CustomValue("GetSMGOverallBSHeight", oCommon, oWindow)
+        mheight = CSSharedFunctions.CustomValue("GetSMGOverallBSHeight", oCommon, oWindow)
 
         ' Mulled groups use the mull box size and others the overall size. Doors leave out the
         ' sill. A 36 x 80 door gives (36 + 80 * 2) / 12 = 16.33 ft, while a 36 x 60 window gives
@@ -408,7 +408,7 @@ Partial Public Class Pricing_JK_2021 : Inherits VSAPKLibrary
         ' Forgent is tested on the top-level unit, so every window in the tree is judged the same
         ' way.
         mIsForgent = CC_IsForgent(oMainUnit)
-        moverallwidthCalc = CustomValue("CalculateSMGOverallRoughOpeningPerFt4Sides", oCommon, oWindow)
+        moverallwidthCalc = CSSharedFunctions.CustomValue("CalculateSMGOverallRoughOpeningPerFt4Sides", oCommon, oWindow)
 
         mIsRadiusHead = False
         mIsGeometric = False
@@ -501,7 +501,7 @@ Partial Public Class Pricing_JK_2021 : Inherits VSAPKLibrary
         mCasingStops = GetQuestionCurrentBackEndValue(oWindow.ParentWrapping, "Casing-Jambs-Trim", "Casing Stops", True)
 
         mIsForgent = CC_IsForgent(oMainUnit)
-        moverallwidthCalc = CustomValue("CalculateSMGOverallRoughOpeningPerFt4Sides", oCommon, oWindow)
+        moverallwidthCalc = CSSharedFunctions.CustomValue("CalculateSMGOverallRoughOpeningPerFt4Sides", oCommon, oWindow)
 
         mIsRadiusHead = False
         mIsGeometric = False

@@ -138,7 +138,7 @@ Partial Public Class Pricing_JK_2021
         bIsUltra = CC_IsUltra(oNoBiasWindow)
         bIsScreenOnExterior = CC_IsScreenOnExterior(oNoBiasWindow)
 
-        fScreenOSMPerimeter = CustomValue("CalculateScreenOSMPerimeterFt", oCommon, oWindow)
+        fScreenOSMPerimeter = CSSharedFunctions.CustomValue("CalculateScreenOSMPerimeterFt", oCommon, oWindow)
         fScreenOSMPerimeter = Round(fScreenOSMPerimeter, 0.01)
 
         bScreenColorPriceExists = Nothing
@@ -289,7 +289,7 @@ Partial Public Class Pricing_JK_2021
         '********APPLIES FINISH PRICE FOR WOOD SCREENS******
         If sInterior = "" Then sInterior = sInterior_Frame
         If sFinish = "Unfinished" Or bIsComponentPartKit Then Exit Function
-        dScreenOSMPerimeterCalc = CustomValue("CalculateScreenOSMPerimeterFt", oCommon, oWindow)
+        dScreenOSMPerimeterCalc = CSSharedFunctions.CustomValue("CalculateScreenOSMPerimeterFt", oCommon, oWindow)
         dScreenOSMPerimeterCalc = Round(dScreenOSMPerimeterCalc, 0.01)
 
         If bIsLooseScreen = False Then
@@ -436,7 +436,7 @@ Partial Public Class Pricing_JK_2021
         ' + 4.00 × 12.5 sq ft gives 100.00.
         If s_ComboSize = "Oversized" Then
             Dim d_SqFtCombo As Single = Nothing
-            d_SqFtCombo = CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
+            d_SqFtCombo = CSSharedFunctions.CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
             d_PriceComboBase = LookupPricingAttr("Combo Base Charge - Oversized 2017", "0", s_PricingLookup, "", lPBID)
             d_PriceComboPrice_per_Inch = LookupPricingAttr("Combo Square Ft Charge - Oversized 2017", "0", s_PricingLookup, "", lPBID)
             d_PriceComboPrice_per_Inch = d_PriceComboPrice_per_Inch * d_SqFtCombo
@@ -763,7 +763,7 @@ Partial Public Class Pricing_JK_2021
         If sWideBlindStop <> "Yes" Then Exit Function
 
         Dim fBoxSizePerFt3Sides As Single = Nothing
-        fBoxSizePerFt3Sides = CustomValue("CalculateBoxSizePerFt3Sides", oCommon, oWindow)
+        fBoxSizePerFt3Sides = CSSharedFunctions.CustomValue("CalculateBoxSizePerFt3Sides", oCommon, oWindow)
         Dim d_WideBlindStopCost As Single = Nothing
 
         If sWideBlindStop = "Yes" Then

@@ -178,7 +178,7 @@ Partial Public Class Pricing_JK_2021
         StrikePrepAstragal = GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Strike Prep on Astragal", True)
 
 
-        VentNumber = CustomValue("ReturnNumberVenting", oCommon, Win)
+        VentNumber = CSSharedFunctions.CustomValue("ReturnNumberVenting", oCommon, Win)
 
         ' Only exterior, folding or pivot units can carry a strike colour charge. All other units
         ' return 0.

@@ -12,4 +12,27 @@ Public Class PriceRoundingTests
         Assert.Equal(13.55, WeltaRia.PKLibrary.Pricing_JK_2021.Round(13.53, 0.05, 0), 6)
     End Sub
 
+    <Fact>
+    Public Sub AWideBlindStopIsItsThreeSidedBoxLengthFromTheSharedFunctionsTimesTheRateRoundedUp()
+        Using database As New LocalDatabase(
+                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+                "INSERT INTO AttrPricing VALUES (435, 'Yes', '-', '-', 2, NULL)")
+            Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1016", "Pricing_JK_2021", 0), WeltaRia.PKLibrary.Pricing_JK_2021)
+            DirectCast(pricing, AVSAObject).DataAccess = database.Open()
+            Dim unit As New Window With {.ParentWrapping = New VSAWrapping}
+            Dim windowset As New Windowset
+            windowset.Windows.Add(unit)
+            DirectCast(unit, AWindow).ParentWindowset = windowset
+            DirectCast(unit, AWindow).Width = 37
+            DirectCast(unit, AWindow).Height = 60
+            Dim trim As New QuestionGroup With {.BackendName = "Casing-Jambs-Trim"}
+            trim.Questions.Add(New Question With {.BackendName = "Wide Blind Stop", .QuestionType = QuestionTypes.Standard_Question, .CurrentAnswer = New Answer With {.BackendName = "Yes"}})
+            unit.ParentWrapping.QuestionGroups.Add(trim)
+
+            ' (37 + 60 * 2) / 12 is 13.08 ft at 2.00, 26.16, rounded up to 0.05: 26.20.
+            Assert.Equal(26.2F, pricing.CustomValue("ReturnWideBlindStopPrice", New VSACommon, unit), 4)
+        End Using
+    End Sub
+
 End Class
