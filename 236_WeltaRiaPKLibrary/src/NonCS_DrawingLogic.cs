@@ -65,7 +65,7 @@ namespace WeltaRia.PKLibrary
                 // question; otherwise no line is drawn.
                 foreach (Answer loopoption in SourceWrap.WindowSets[0].Dimensions["TipToTip Measurement Type"].Answers)
                 {
-                    if (loopoption.Visible && SharedLibrary.GetTipToTipType(loopoption.BackendName) == TipToTipTypes.RO)
+                    if (loopoption.Visible && SharedLibrary.GetTipToTipType(loopoption.BackendName) == TipToTipTypes.RoughOpening)
                     {
                         ROQuestionAvailable = true;
                         break;
@@ -74,7 +74,7 @@ namespace WeltaRia.PKLibrary
 
                 if (ROQuestionAvailable)
                 {
-                    TipToTipMeasurementType = TipToTipTypes.RO;
+                    TipToTipMeasurementType = TipToTipTypes.RoughOpening;
                 }
                 else
                 {
@@ -351,7 +351,7 @@ namespace WeltaRia.PKLibrary
                     DimLineText = DataAccess.GetStandardPKMessageTranslation(2004, "MO");
                     break;
 
-                case TipToTipTypes.RO:
+                case TipToTipTypes.RoughOpening:
                     DimLineText = DataAccess.GetStandardPKMessageTranslation(2005, "RO");
                     break;
             }
