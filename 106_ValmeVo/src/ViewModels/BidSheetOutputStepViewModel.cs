@@ -1282,7 +1282,7 @@ namespace ValmeVo.ViewModels
                        headerCells.Add(row.FrameHeight.ToString());
 
                        existingRows.Clear();
-                       foreach (GlobalChange g in row.GlobalChangeList)
+                       foreach (GlobalChange g in row.GlobalChangeList ?? new GlobalChangeList())
                        {
                            // Each name may appear only once per combination, or Dictionary.Add
                            // throws and the worker fails.
