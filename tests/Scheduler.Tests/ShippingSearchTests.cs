@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -21,6 +22,11 @@ namespace ZALDETIA.SchedulerNET.Tests
         {
             Writes.Add("search " + Status + " " + ShipDateSearchType + " " + ShipDates.Count + " dates, clients " + ClientSearchType + ", zones " + ShipZoneSearchType);
             return ShippingOrders;
+        }
+
+        public override ClientShipInfoList GetDistinctClientShipInfo()
+        {
+            return new ClientShipInfoList { new ClientShipInfo { Name = "Lakeside", ShipState = "MN" } };
         }
 
         public override ActiveReport[] GetShippingReports()
@@ -66,6 +72,27 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal(new[] { "search Received Range 2 dates, clients None, zones None" }, m_oData.Writes);
             Assert.Equal("4002 1of1 MN;4001 1of1 WI", listed);
             Assert.True(data.IndexOf("4001 1of1") < data.IndexOf("4002 1of1"));
+        }
+
+        [Fact]
+        public void AShippingSearchTakingInClientsIsRefusedUntilAClientIsPicked()
+        {
+            List<string> dialogs = MessageBoxCloser.Answer(() => m_oWindow.OpenScreen("Shipping/Work Order Shipping Search"), dialog =>
+            {
+                if (!(dialog is FormSearchShippingWO))
+                    return DialogResult.OK;
+                dialog.BeginInvoke((Action)(() =>
+                {
+                    Find<ComboBox>(dialog, "cbxClients").SelectedIndex = (int)BasicSearchTypes.Include;
+                    Find<Button>(dialog, "btnSearch").PerformClick();
+                    Find<ListView>(dialog, "lvClients").Items[0].Selected = true;
+                    Find<Button>(dialog, "btnSearch").PerformClick();
+                }));
+                return DialogResult.None;
+            });
+
+            Assert.Contains("Need to select one or more customers!", dialogs);
+            Assert.Equal(new[] { "search Received Range 2 dates, clients Include, zones None" }, m_oData.Writes);
         }
 
         [Fact]
