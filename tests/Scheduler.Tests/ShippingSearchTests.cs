@@ -31,7 +31,8 @@ namespace ZALDETIA.SchedulerNET.Tests
 
         public override ActiveReport[] GetShippingReports()
         {
-            return new[] { new ActiveReport { Name = BaseShippingReportConst.SHIPPING }, new ActiveReport { Name = BaseShippingReportConst.PACKING_SLIP,
+            return new[] { new ActiveReport { Name = BaseShippingReportConst.SHIPPING,
+                Definition = "<Report><Section Type=\"Detail\"><TextBox DataField=\"Name\" /></Section></Report>", RecordSetPattern = "/ShippingReport/Customers/Customer" }, new ActiveReport { Name = BaseShippingReportConst.PACKING_SLIP,
                 Definition = "<Report><Section Type=\"Detail\"><TextBox DataField=\"WorkOrderNumber\" /></Section></Report>", RecordSetPattern = "/PackingSlipReport/Orders/Order" } };
         }
     }
@@ -72,6 +73,38 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal(new[] { "search Received Range 2 dates, clients None, zones None" }, m_oData.Writes);
             Assert.Equal("4002 1of1 MN;4001 1of1 WI", listed);
             Assert.True(data.IndexOf("4001 1of1") < data.IndexOf("4002 1of1"));
+        }
+
+        [Fact]
+        public void TheShippingReportListsTheFoundClientsByShipState()
+        {
+            m_oData.ShippingOrders.Add(new WorkOrder { WorkOrderNumber = "4001 1of1", Quantity = 1, ShippingName = "Westby", ShippingIntegrationID = "C-1", ShippingState = "WI" });
+            m_oData.ShippingOrders.Add(new WorkOrder { WorkOrderNumber = "4002 1of1", Quantity = 1, ShippingName = "Lakeside", ShippingIntegrationID = "C-9", ShippingState = "MN" });
+            string data = null;
+
+            MessageBoxCloser.Answer(() => m_oWindow.OpenScreen("Shipping/Work Order Shipping Search"), dialog =>
+            {
+                if (dialog is FormSearchShippingWO)
+                    Find<Button>(dialog, "btnSearch").PerformClick();
+                else if (dialog is FormWOShippingSummary)
+                {
+                    ToolBar toolBar = Find<ToolBar>(dialog, "tbWorkOrders");
+                    dialog.BeginInvoke((Action)(() =>
+                    {
+                        typeof(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(toolBar, new object[] { new ToolBarButtonClickEventArgs(toolBar.Buttons[2]) });
+                        dialog.Close();
+                    }));
+                    return DialogResult.None;
+                }
+                else if (dialog is FormSelectShippingReport)
+                    Find<ListView>(dialog, "listView1").Items[0].Selected = true;
+                else if (dialog is ReportViewer)
+                    data = File.ReadAllText(Directory.GetFiles(Path.GetDirectoryName(typeof(BaseShippingSearch).Assembly.Location), "*.xml")
+                        .Single(f => Guid.TryParse(Path.GetFileNameWithoutExtension(f), out Guid _)));
+                return DialogResult.OK;
+            });
+
+            Assert.True(data.IndexOf("Lakeside") < data.IndexOf("Westby"));
         }
 
         [Fact]
