@@ -9,7 +9,8 @@ namespace TormeVex
         /// <summary>
         /// Which way Round moves a value that is not a whole multiple of its tolerance: Nearest
         /// (halves away from zero), Up or Down; the other names the PK libraries use round to the
-        /// nearest, save those that say up or down.
+        /// nearest, save those that say up or down, and Away, which moves away from zero (268's cut
+        /// stock: "3 pieces of 3.333, stored as 3.375").
         /// </summary>
         public enum RoundDirection
         {
@@ -64,7 +65,7 @@ namespace TormeVex
                 tolerance = 1;
             double steps = value / tolerance;
             double rounded;
-            switch (Towards(direction))
+            switch (direction == RoundDirection.Away ? (steps < 0 ? -1 : 1) : Towards(direction))
             {
                 case 1:
                     rounded = Math.Ceiling(steps);

@@ -5,27 +5,31 @@ namespace TormeVex.ProductGroups
     {
         NotFiltered = 0,
         FilteredBecauseOfProductGroupDates = 1,
-        NoFiltering_GroupNotExpiredYet,
-        Display,
-        Hide,
+        // The product group helper (018) returns only the two above; 140 reads "not filtered" under
+        // these names too: the window sets pass on Display, the tree on NoFiltering_GroupNotExpiredYet,
+        // the questions try their next key on None, the grilles on NoFiltering or FilterTypeNoFilter,
+        // the mulls on Show.
+        NoFiltering_GroupNotExpiredYet = NotFiltered,
+        Display = NotFiltered,
+        Hide = 4,
         Suppress,
         InvalidType,
         Product,
-        None,
-        Include,
+        None = NotFiltered,
+        Include = 9,
         ShowAsAvailable,
         ShowAsHidden,
         InProductGroupExcluded,
-        FilterTypeNoFilter,
-        FilterTypeAllow,
-        NoFiltering,
-        SuppressInternalData,
+        FilterTypeNoFilter = NotFiltered,
+        FilterTypeAllow = 14,
+        NoFiltering = NotFiltered,
+        SuppressInternalData = 16,
         NormalDisplay,
         CaseSenstive,
         Visible,
         ReadOnlyValue,
         OnlyVendorApproved,
         Exclude,
-        Show
+        Show = NotFiltered
     }
 }

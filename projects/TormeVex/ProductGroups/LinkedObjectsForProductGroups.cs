@@ -68,8 +68,9 @@ namespace TormeVex.ProductGroups
         WindowsetDimension = 62,
         WindowsetDimensionAnswer = 63,
         GrilleType = 64,
-        TreeInProductGroup,
-        GrillePartQuestion_GrilleApp,
+        // 140 keys a tree node's product groups under this name; the editor (239) links them as TreeNode.
+        TreeInProductGroup = TreeNode,
+        GrillePartQuestion_GrilleApp = 66,
         QuestionExpressionRule_GrillePartQuestion_GrilleApp,
         GrillePartAnswer_GrilleApp,
         AnswerExpressionRule_GrillePartAnswer_GrilleApp,

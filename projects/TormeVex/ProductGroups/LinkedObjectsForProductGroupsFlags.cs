@@ -94,7 +94,8 @@ namespace TormeVex.ProductGroups
         public static readonly LinkedObjectsForProductGroupsFlags WindowsetDimension = Bit(62);
         public static readonly LinkedObjectsForProductGroupsFlags WindowsetDimensionAnswer = Bit(63);
         public static readonly LinkedObjectsForProductGroupsFlags GrilleType = Bit(64);
-        public static readonly LinkedObjectsForProductGroupsFlags TreeHiddenByDatesInProductGroup = Bit(65);
+        // The flag of the tree's links (TreeNode: ConvertToFlags gives it), under 140's name.
+        public static readonly LinkedObjectsForProductGroupsFlags TreeHiddenByDatesInProductGroup = TreeNode;
         public static readonly LinkedObjectsForProductGroupsFlags GrillePartQuestion = Bit(66);
         public static readonly LinkedObjectsForProductGroupsFlags QuestionExpressionRule = Bit(67);
         public static readonly LinkedObjectsForProductGroupsFlags GrillePartAnswer = Bit(68);
