@@ -338,7 +338,6 @@ namespace ZALDETIA.HelperClasses
             switch (eStatus)
             {
                 case QuoteTaskStatuses.Active:
-                case QuoteTaskStatuses.Activated:
                 case QuoteTaskStatuses.InProgress:
                 case QuoteTaskStatuses.Overdue:
                 case QuoteTaskStatuses.ReOpened:

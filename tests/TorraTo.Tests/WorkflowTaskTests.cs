@@ -138,7 +138,8 @@ namespace TorraTo.Tests
         public void TheTasksPageReplacesTheFirstWorkflowPageAndListsTheUsersTasksByDeadline()
         {
             Task("Measure", 1, QuoteTaskStatuses.Activated, 9);
-            CALRILINQuoteTask late = Task("Order glass", 1, QuoteTaskStatuses.Activated, -2);
+            // Active, as the workflow engine sets it and the task queries list it.
+            CALRILINQuoteTask late = Task("Order glass", 1, QuoteTaskStatuses.Active, -2);
             Task("Call client", 0, QuoteTaskStatuses.Activated, 0);
             Task("Cut", 2, QuoteTaskStatuses.Activated, 0);
             Task("Check", 1, QuoteTaskStatuses.Activated, 0, TaskTypes.SubTask);

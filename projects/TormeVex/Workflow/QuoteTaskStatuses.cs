@@ -5,8 +5,9 @@ namespace TormeVex
     {
         Inactive,
         Active,
-        Activated,
-        InProgress,
+        // 078's workflow tab names the state the engine sets and the task queries list as Active.
+        Activated = Active,
+        InProgress = 3,
         Completed,
         Incomplete,
         Overdue,
