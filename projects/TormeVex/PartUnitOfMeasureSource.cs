@@ -4,9 +4,11 @@ namespace TormeVex
     public enum PartUnitOfMeasureSource : byte
     {
         Undefined,
-        PartCutUnitOfMeasure,
-        NotSpecified,
+        // The stored byte 291's paste writes for "Resell Unit" (1) and "Cut Length Unit" (2).
         ResellUnit,
-        CutLengthUnit
+        CutLengthUnit,
+        // 058's name for cut length pricing.
+        PartCutUnitOfMeasure = CutLengthUnit,
+        NotSpecified = 3
     }
 }

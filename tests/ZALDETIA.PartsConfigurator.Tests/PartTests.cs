@@ -20,6 +20,17 @@ namespace ZALDETIA.PartsConfigurator.Tests
         }
 
         [Fact]
+        public void APartStoredAsCutLengthUnitIsPricedByItsLength()
+        {
+            // 291's paste stores "Cut Length Unit" as 2 and "Resell Unit" as 1.
+            Part part = new Part(0) { AllowsCutLength = true, ListPriceAdder = 5, ListPricePerUnit = 2.5f, CutLength = 12 };
+            part.PricingUnitOfMeasureSource = (PartUnitOfMeasureSource)2;
+            Assert.Equal(35f, part.CalculateListPrice());
+            part.PricingUnitOfMeasureSource = (PartUnitOfMeasureSource)1;
+            Assert.Equal(7.5f, part.CalculateListPrice());
+        }
+
+        [Fact]
         public void CustomCostCountsOnlyForCustomAndNonStockParts()
         {
             Part part = new Part(0) { ListPriceAdder = 1, ListPricePerUnit = 2, CustomPartCost = 9 };
