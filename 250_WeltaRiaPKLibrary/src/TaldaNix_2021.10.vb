@@ -191,10 +191,10 @@ Partial Public Class TaldaNix_2021
         seriesname = oWindow.SeriesName
         sashmaterial = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Sash Material", True)
 
-        TotalRoughOpeningSqFt = CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
-        AddedTopWidth = CustomValue("CalculateTopSashOSMWidth", Nothing, oWindow)
-        AddedTopHeight = CustomValue("CalculateTopSashOSMHeight", Nothing, oWindow)
-        AddedBottomHeight = CustomValue("CalculateBottomSashOSMHeight", Nothing, oWindow)
+        TotalRoughOpeningSqFt = CSSharedFunctions.CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
+        AddedTopWidth = CSSharedFunctions.CustomValue("CalculateTopSashOSMWidth", Nothing, oWindow)
+        AddedTopHeight = CSSharedFunctions.CustomValue("CalculateTopSashOSMHeight", Nothing, oWindow)
+        AddedBottomHeight = CSSharedFunctions.CustomValue("CalculateBottomSashOSMHeight", Nothing, oWindow)
         bSashKit = CC_IsSashKit(oWindow)
 
         Width = 0
@@ -507,7 +507,7 @@ Partial Public Class TaldaNix_2021
         Sterlingtype = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True)
 
         'Logic to lookup the SterlingClass 
-        SterlingSashSqFt = CustomValue("CalculateSquareFootBoxsizeTopSash", oCommon, oWindow)
+        SterlingSashSqFt = CSSharedFunctions.CustomValue("CalculateSquareFootBoxsizeTopSash", oCommon, oWindow)
 
         bIsTopSash = CC_IsSUTop(oWindow)
         bIsBottomSash = CC_IsSUBottom(oWindow)

@@ -83,8 +83,8 @@ Partial Public Class TaldaNix_2021
         sSeries = poParentWindow.SeriesName
 
         'GET OSM WIDTH AND HTS
-        Dim dblOSMWidth As Single = CustomValue("CalculateSashOSMWidth", Nothing, oSlabSU)
-        Dim dblOSMHts As Single = CustomValue("CalculateSashOSMHeight", Nothing, oSlabSU)
+        Dim dblOSMWidth As Single = CSSharedFunctions.CustomValue("CalculateSashOSMWidth", Nothing, oSlabSU)
+        Dim dblOSMHts As Single = CSSharedFunctions.CustomValue("CalculateSashOSMHeight", Nothing, oSlabSU)
 
         If sSeries Is Nothing Then
             sSeries = "-"

@@ -67,7 +67,7 @@ Partial Public Class TaldaNix_2021
         IsBottomSweep = CC_IsSUBottom(oWindow)
         IsFixed = CC_IsForgent(oWindow)
         ''Get Variables
-        NextLargestBSHeight = CustomValue("GetNextLargestBSHeight", oCommon, oWindow)
+        NextLargestBSHeight = CSSharedFunctions.CustomValue("GetNextLargestBSHeight", oCommon, oWindow)
         ''---(End)
 
         '---End Notes Section
@@ -201,11 +201,11 @@ Partial Public Class TaldaNix_2021
         '-----------------------------------------------
         ' Custom Functions Call that collects size data
         '-----------------------------------------------
-        NextLargestBSHeight = CustomValue("GetNextLargestBSHeight", oCommon, oWindow)
-        NextLargestTopGSWidth = CustomValue("GetNextLargestTopGSWidth", oCommon, oWindow)
-        NextLargestTopGSHeight = CustomValue("GetNextLargestTopGSHeight", oCommon, oWindow)
-        NextLargestBottomGSWidth = CustomValue("GetNextLargestBottomGSWidth", oCommon, oWindow)
-        NextLargestBottomGSHeight = CustomValue("GetNextLargestBottomGSHeight", oCommon, oWindow)
+        NextLargestBSHeight = CSSharedFunctions.CustomValue("GetNextLargestBSHeight", oCommon, oWindow)
+        NextLargestTopGSWidth = CSSharedFunctions.CustomValue("GetNextLargestTopGSWidth", oCommon, oWindow)
+        NextLargestTopGSHeight = CSSharedFunctions.CustomValue("GetNextLargestTopGSHeight", oCommon, oWindow)
+        NextLargestBottomGSWidth = CSSharedFunctions.CustomValue("GetNextLargestBottomGSWidth", oCommon, oWindow)
+        NextLargestBottomGSHeight = CSSharedFunctions.CustomValue("GetNextLargestBottomGSHeight", oCommon, oWindow)
         Model = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True, "")
         Pricelk = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Pricing Lookup", False, "")
         SashSplit = oWindow.Dimensions.Item("Sash Split").CurrentAnswer.ToString
@@ -390,8 +390,8 @@ Partial Public Class TaldaNix_2021
         WinSeriesID = oWindow.SeriesID
 
         ''------- USED FOR NC SIZING
-        BoxSizeSqFt = CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
-        BoxSizePerFt = CustomValue("CalculateBoxSizePerFt", oCommon, oWindow)
+        BoxSizeSqFt = CSSharedFunctions.CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
+        BoxSizePerFt = CSSharedFunctions.CustomValue("CalculateBoxSizePerFt", oCommon, oWindow)
 
         If WindowStyle <> "Oversized" Then
             '' For Traditional DH Base Total
@@ -427,7 +427,7 @@ Partial Public Class TaldaNix_2021
 
                 Dim NC_BoxSizeTopSashG As Single
                 Dim NC_BoxSizeTopSashG1 As Object
-                NC_BoxSizeTopSashG = CustomValue("CalculateSquareFootBoxsizeTopSash", oCommon, oWindow)
+                NC_BoxSizeTopSashG = CSSharedFunctions.CustomValue("CalculateSquareFootBoxsizeTopSash", oCommon, oWindow)
                 NC_BoxSizeTopSashG1 = " "
                 ' Top-sash box size band: up to 13.44 is A, up to 15.33 is B, above that is C.
                 ' For example, 14.0 falls in B.
@@ -488,8 +488,8 @@ Partial Public Class TaldaNix_2021
 
         '''''Price block constants
         SeriesID = oWindow.SeriesID
-        NextLargestBSHeight = CustomValue("GetNextLargestBSHeight", oCommon, oWindow)
-        NextLargestBSWidth = CustomValue("GetNextLargestBSWidth", oCommon, oWindow)
+        NextLargestBSHeight = CSSharedFunctions.CustomValue("GetNextLargestBSHeight", oCommon, oWindow)
+        NextLargestBSWidth = CSSharedFunctions.CustomValue("GetNextLargestBSWidth", oCommon, oWindow)
         Model = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True, "")
         SashSplit = oWindow.Dimensions.Item("Sash Split").CurrentAnswer.ToString
         WindowStyle = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Nominal Size", False, "")

@@ -53,12 +53,12 @@ Partial Public Class TaldaNix_2021
         bSUTop = CC_IsSUTop(oWindow)
         bSUBottom = CC_IsSUBottom(oWindow)
 
-        BSHeightLimit = CustomValue("GetNextLargestBSHeight", oCommon, oWindow)
+        BSHeightLimit = CSSharedFunctions.CustomValue("GetNextLargestBSHeight", oCommon, oWindow)
 
-        TopSashNextLargestWidth = CustomValue("GetNextLargestTopGSWidth", oCommon, oWindow)
-        TopSashNextLargestHeight = CustomValue("GetNextLargestTopGSHeight", oCommon, oWindow)
-        BtmSashNextLargestWidth = CustomValue("GetNextLargestBottomGSWidth", oCommon, oWindow)
-        BtmSashNextLargestHeight = CustomValue("GetNextLargestBottomGSHeight", oCommon, oWindow)
+        TopSashNextLargestWidth = CSSharedFunctions.CustomValue("GetNextLargestTopGSWidth", oCommon, oWindow)
+        TopSashNextLargestHeight = CSSharedFunctions.CustomValue("GetNextLargestTopGSHeight", oCommon, oWindow)
+        BtmSashNextLargestWidth = CSSharedFunctions.CustomValue("GetNextLargestBottomGSWidth", oCommon, oWindow)
+        BtmSashNextLargestHeight = CSSharedFunctions.CustomValue("GetNextLargestBottomGSHeight", oCommon, oWindow)
         'Frame Charge input
         Dim dWindowHeight As Single
         Dim sSeries As String
@@ -420,7 +420,7 @@ Partial Public Class TaldaNix_2021
                 If ZA = "Sterling" Or ZA = "EP Sterling" Or bIsPocketWindow = True Then
 
                     Dim dTopSashSqaurefootBoxsize As Single
-                    dTopSashSqaurefootBoxsize = CustomValue("CalculateSquareFootBoxsizeTopSash", oCommon, oWindow)
+                    dTopSashSqaurefootBoxsize = CSSharedFunctions.CustomValue("CalculateSquareFootBoxsizeTopSash", oCommon, oWindow)
                     Dim boxsizeTop As Object = " "
 
                     ' Box size bands: up to 13.44 is A, up to 15.33 is B, and anything larger
@@ -543,7 +543,7 @@ Partial Public Class TaldaNix_2021
                     ' The split charge applies to Sterling, EP Sterling, pocket windows, and
                     ' XL Sterling when exactly one sash is Oversized.
                     Dim dBtmSashSqaurefootBoxsize As Single
-                    dBtmSashSqaurefootBoxsize = CustomValue("CalculateSquareFootBoxsizeBtmSash", oCommon, oWindow)
+                    dBtmSashSqaurefootBoxsize = CSSharedFunctions.CustomValue("CalculateSquareFootBoxsizeBtmSash", oCommon, oWindow)
                     Dim boxsizeBottom As Object = " "
                     If dBtmSashSqaurefootBoxsize <= 13.44 Then
                         boxsizeBottom = "A"
@@ -617,7 +617,7 @@ Partial Public Class TaldaNix_2021
         seriesid = oWindow.SeriesID
         Dim BSHeightLimit As Single
 
-        BSHeightLimit = CustomValue("GetNextLargestBSHeight", oCommon, oWindow)
+        BSHeightLimit = CSSharedFunctions.CustomValue("GetNextLargestBSHeight", oCommon, oWindow)
 
         Dim ZA As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True)
         Dim SashSplit As Object = oWindow.Dimensions("Sash Split").CurrentAnswer.ToString()
@@ -662,7 +662,7 @@ Partial Public Class TaldaNix_2021
         bIsVinyl = CC_IsVinyl(oWindow)
         bIsSashKit = CC_IsSashKit(oWindow)
 
-        SashNextLargestHeight = CustomValue("GetNextLargestBSHeight", oCommon, oWindow)
+        SashNextLargestHeight = CSSharedFunctions.CustomValue("GetNextLargestBSHeight", oCommon, oWindow)
 
         SashGlass = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Glass", "Glass", False)
         Dim oBottomSash As WindowList

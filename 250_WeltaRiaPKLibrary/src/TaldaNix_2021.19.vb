@@ -79,7 +79,7 @@ Partial Public Class TaldaNix_2021
         prodCondit = CC_IsCustomWidthUnit(oWindow)
         prodConditVinyl = CC_IsVinyl(oWindow)
         prodCondit2 = CC_IsSashKit(oWindow)
-        newWidth = CustomValue("GetNextLargestBSWidth", oCommon, oWindow)
+        newWidth = CSSharedFunctions.CustomValue("GetNextLargestBSWidth", oCommon, oWindow)
         Dim frame As Single = 0
         Char415 = oWindow.SeriesID
         Dim ProductTypeID As String = oWindow.BaseProductTypeID.ToString()
@@ -319,7 +319,7 @@ Partial Public Class TaldaNix_2021
         intPriceBookID = GetPriceBookID(oWindow.LibraryObject)
         IsRadiusHead = CC_IsRadiusHead(oWindow)
         IsGeometric = CC_IsGeometric(oWindow)
-        intBoxSize = CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
+        intBoxSize = CSSharedFunctions.CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
         char456 = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Pricing Lookup", False, "")
         strAorB = " "
         ' Radius-head and geometric units are checked first, so they always price as NON-RECT

@@ -243,10 +243,10 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
             ' make sure that if there is a dimension change, we flag a nonstandard
             ' size by checking the calculation
             Dim sngWidth As Single
-            sngWidth = CustomValue("CalculateNextWidth", oCommon, oWindow)
+            sngWidth = CSSharedFunctions.CustomValue("CalculateNextWidth", oCommon, oWindow)
             If oWindow.Width <> sngWidth Then CustomWidth = True
             Dim sngHeight As Single
-            sngHeight = CustomValue("CalculateNextHeight", oCommon, oWindow)
+            sngHeight = CSSharedFunctions.CustomValue("CalculateNextHeight", oCommon, oWindow)
             If oWindow.Height <> sngHeight Then CustomHgt = True
          End If
 

@@ -260,17 +260,17 @@ Partial Public Class TaldaNix_2021
 
         '================================    Special calculation area  ==================================
 
-        dBoxSizeSqFt = CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
-        dSashKitBoxSizePerFt = CustomValue("CalculateBoxSizePerFt", oCommon, oWindow)
-        dMDHSashKitBoxSizePerFt = CustomValue("CalculateMDHSashKitBoxSizePerFt", oCommon, oWindow)
-        dMDHSashKitBoxSizeSqFt = CustomValue("CalculateMDHSashKitBoxSizeSqFt", oCommon, oWindow)
-        dSashKitSqFt = CustomValue("CalculateRoughOpeningPerFt4Sides", oCommon, oWindow)
+        dBoxSizeSqFt = CSSharedFunctions.CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
+        dSashKitBoxSizePerFt = CSSharedFunctions.CustomValue("CalculateBoxSizePerFt", oCommon, oWindow)
+        dMDHSashKitBoxSizePerFt = CSSharedFunctions.CustomValue("CalculateMDHSashKitBoxSizePerFt", oCommon, oWindow)
+        dMDHSashKitBoxSizeSqFt = CSSharedFunctions.CustomValue("CalculateMDHSashKitBoxSizeSqFt", oCommon, oWindow)
+        dSashKitSqFt = CSSharedFunctions.CustomValue("CalculateRoughOpeningPerFt4Sides", oCommon, oWindow)
         dSashKitBoxSizeSqFt = CustomValue("CalculateRoughOpeningSQFt", oCommon, oWindow)
-        dSashKitBoxSizeWidhtPerFt = CustomValue("CalculateBoxSizeWidthPerFt", oCommon, oWindow)
-        dSashKitBoxSizeHeightPerFt = CustomValue("CalculateBoxSizeHeightPerFt", oCommon, oWindow)
+        dSashKitBoxSizeWidhtPerFt = CSSharedFunctions.CustomValue("CalculateBoxSizeWidthPerFt", oCommon, oWindow)
+        dSashKitBoxSizeHeightPerFt = CSSharedFunctions.CustomValue("CalculateBoxSizeHeightPerFt", oCommon, oWindow)
         ' This uses the same calculation as dBoxSizeSqFt. dWindowSqrFt keeps that value while
         ' dSqFt is reassigned, so later sections can still use it.
-        dWindowSqrFt = CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
+        dWindowSqrFt = CSSharedFunctions.CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
 
 
         ' Without a "Sash Split" dimension, dSashSplit stays 0. Every even-split test (= 0.5) then
@@ -350,7 +350,7 @@ Partial Public Class TaldaNix_2021
             ElseIf bMultiWideCasementPricing And Not bIsAwning And Not bIsOversized And Not bIsCasementBay And Not bIsCasementBow Then
                 ' The multi-wide casement price is a custom calculation. It is used only when the
                 ' unit is not an awning, oversized, bay or bow.
-                dTotalBasePrice = CustomValue("MultiWideCasementPrice", oCommon, oWindow)
+                dTotalBasePrice = CSSharedFunctions.CustomValue("MultiWideCasementPrice", oCommon, oWindow)
             ElseIf bIsCasementBay And Not bIsPictureOfCSBay And Not bIsStandardSizeBay And bIsOversized = False And bIsOversizedCsPricedAsPicture = False Or bIsCasementBow And Not bIsStandardSizeBow And bIsOversized = False Then
                 If sSeriesNam = "Heritage Series" Then
                     dTotalBasePrice = DataAccess.LookupPricingDim("HeritageCSBasePrices1 2017", "0", oWindow.Width, oWindow.Height, ErrorCode, BookID)
@@ -1290,7 +1290,7 @@ Partial Public Class TaldaNix_2021
             dTotalBasePrice = dTotalBasePrice + dBaseCharge
 
             'TiltTurnPF
-            dPerimeter = CustomValue("CalculateRoughOpeningPerFt4Sides", oCommon, oWindow)
+            dPerimeter = CSSharedFunctions.CustomValue("CalculateRoughOpeningPerFt4Sides", oCommon, oWindow)
             ' The tilt-turn perimeter rate is keyed by the hinge answer; the base and square-foot
             ' rates are keyed by grille type.
             dPFCharge = DataAccess.LookupPricingAttr("TiltTurn PF Charge 2017", "0", sHinge, "", BookID)
@@ -1299,7 +1299,7 @@ Partial Public Class TaldaNix_2021
 
             'tiltturnSqft
 
-            dSqFt = CustomValue("CalculateRoughOpeningSQFT", oCommon, oWindow)
+            dSqFt = CSSharedFunctions.CustomValue("CalculateRoughOpeningSQFT", oCommon, oWindow)
             If bIsInsulatedGlassUnit Then
                 dSqFtCharge = DataAccess.LookupPricingAttr("TiltTurn SF Charge INS 2017", "0", sGrilleType, "", BookID)
             Else
@@ -1310,7 +1310,7 @@ Partial Public Class TaldaNix_2021
 
             ' Finished-frame units add a subsill charge per foot of box width.
             If sConstruction = "Finished Frame" Then
-                dFinishedFrameSubsillperFt = CustomValue("CalculateBoxSizeWidthPerFt", oCommon, oWindow)
+                dFinishedFrameSubsillperFt = CSSharedFunctions.CustomValue("CalculateBoxSizeWidthPerFt", oCommon, oWindow)
                 dFinishedFrameSubsill = DataAccess.LookupPricingAttr("TiltTurn FinishedFrame Subsill 2017", "0", sConstruction, "", BookID)
                 dFinishedFrameSubsill = dFinishedFrameSubsill * dFinishedFrameSubsillperFt
                 dTotalBasePrice = dFinishedFrameSubsill + dTotalBasePrice

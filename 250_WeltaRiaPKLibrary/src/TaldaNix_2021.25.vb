@@ -207,7 +207,7 @@ Partial Public Class TaldaNix_2021
             b_isVistaLuxeProduct = CC_IsVistaLuxe(oWindow)
             b_oProd_IsVistaLuxeDirectSet = CC_IsVistaLuxeDirectSet(oWindow)
 
-            d_boxSizePerFt = CustomValue("CalculateBoxSizePerFt", oCommon, oWindow)
+            d_boxSizePerFt = CSSharedFunctions.CustomValue("CalculateBoxSizePerFt", oCommon, oWindow)
             b_oProd_IsMagnumStudio = False
             If str_tempModelTyped = "Match Magnum Profile" And b_oProd_IsDoubleSingleHungStudio = True Then
                 b_oProd_IsMagnumStudio = True
@@ -344,7 +344,7 @@ Partial Public Class TaldaNix_2021
                     Dim f_perSqFtPrice As Single
                     Dim f_dblBoxSizeSqFt As Single
                     f_perSqFtPrice = 0
-                    f_dblBoxSizeSqFt = CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
+                    f_dblBoxSizeSqFt = CSSharedFunctions.CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
 
                     f_perSqFtPrice = LookupPricingAttr("NGI", "479", "-", "-", i_priceBookID) 'Get per sqft price
 

@@ -627,7 +627,7 @@ Partial Public Class TaldaNix_2021
         For Each myWindow In glasses
             If myWindow.glass.Count Then
                 If Not myWindow.glass(0) Is Nothing Then
-                    glass = CustomValue("CalculateGlassBaseCost", ocommon, myWindow)
+                    glass = CSSharedFunctions.CustomValue("CalculateGlassBaseCost", ocommon, myWindow)
 
                 End If
             End If

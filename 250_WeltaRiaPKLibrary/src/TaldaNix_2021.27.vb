@@ -340,7 +340,7 @@ Partial Public Class [TaldaNix_2021]
         Dim fPurchasingMultiplier As Single
 
         'GET COST
-        fCostGlassPerSF = CustomValue("CalculateGenericGlassCost", oSU.ParentCommon, oGlassSU)
+        fCostGlassPerSF = CSSharedFunctions.CustomValue("CalculateGenericGlassCost", oSU.ParentCommon, oGlassSU)
         fOptionalGlassCostOperand = oSU.LookupPricingAttr("Glass Cost Multiplier", "1667", "-", "-", nPriceBookID)
         fPurchasingMultiplier = oSU.LookupPricingAttr("Purchasing Multiplier", "1667", "-", "-", nPriceBookID)
         fOptionalGlassPrice = (fCostGlassPerSF * fOptionalGlassCostOperand) * fPurchasingMultiplier

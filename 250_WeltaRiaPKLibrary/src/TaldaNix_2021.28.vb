@@ -567,8 +567,8 @@ Partial Public Class TaldaNix_2021
         CSPO_CurrentValue = ""
         CS_CurrentValue = ""
 
-        PostStatQty = CustomValue("ReturnNumberStatCSMultiWide", oCommon, tempWindow)
-        NumberVentingLites = CustomValue("ReturnNumberVentingCSMultiWide", oCommon, tempWindow)
+        PostStatQty = CSSharedFunctions.CustomValue("ReturnNumberStatCSMultiWide", oCommon, tempWindow)
+        NumberVentingLites = CSSharedFunctions.CustomValue("ReturnNumberVentingCSMultiWide", oCommon, tempWindow)
 
         'loop thru geometries to locate windowset to discover panel amounts
 
@@ -593,8 +593,8 @@ Partial Public Class TaldaNix_2021
         End If
 
 
-        NextLargerWidth = CustomValue("GetNextLargestBSWidth", Nothing, tempWindow)
-        NextLargerHeight = CustomValue("GetNextLargestBSHeight", Nothing, tempWindow)
+        NextLargerWidth = CSSharedFunctions.CustomValue("GetNextLargestBSWidth", Nothing, tempWindow)
+        NextLargerHeight = CSSharedFunctions.CustomValue("GetNextLargestBSHeight", Nothing, tempWindow)
 
         posinchwide = tempWindow.Width
         posinchtall = tempWindow.Height

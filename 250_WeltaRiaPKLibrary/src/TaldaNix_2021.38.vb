@@ -389,8 +389,8 @@ Partial Public Class TaldaNix_2021
         End If
         dblSeriesQuantity = oWindow.ParentCommon.WindowSets(0).ParentWindowGroup.Quantity
 
-        npfOpeningHeight = CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
-        npfOpeningWidth = CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
+        npfOpeningHeight = CSSharedFunctions.CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
+        npfOpeningWidth = CSSharedFunctions.CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
 
 
         dblHead = 0

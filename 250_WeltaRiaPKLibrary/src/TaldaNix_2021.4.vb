@@ -729,7 +729,7 @@ continue_on:
                 End If
 
                 ' Overwritten on every pass, so it keeps the last left unit's value.
-                lLeftMullBoxWidth = CustomValue("CalculateMullBoxWidth", oCommon, oLeftWindow)
+                lLeftMullBoxWidth = CSSharedFunctions.CustomValue("CalculateMullBoxWidth", oCommon, oLeftWindow)
 
                 If CC_IsCasementProduct(oLeftWindow) Then bIsLeftCasement = True
                 If intCount = 2 And CC_IsCasementProduct(oLeftWindow) Then bIsTopMullCasement = True
@@ -856,8 +856,8 @@ continue_on:
                 If bIsVivante = True Then
                     pricing_multiplier_group1665 = oCommon.LookupPricingAttr(sRFrameInteriorFinish, "1665", "-", "-", iPriceBookID)
                 End If
-                dblMullBoxWidthRight = CustomValue("CalculateMullBoxWidth", oCommon, oRightWindow)
-                lRightMullBoxWidth = CustomValue("CalculateMullBoxWidth", oCommon, oRightWindow)
+                dblMullBoxWidthRight = CSSharedFunctions.CustomValue("CalculateMullBoxWidth", oCommon, oRightWindow)
+                lRightMullBoxWidth = CSSharedFunctions.CustomValue("CalculateMullBoxWidth", oCommon, oRightWindow)
                 ' intCount now holds the number of left units. With exactly one left unit, the
                 ' right value becomes the sum of both widths, e.g. 2.5 + 3 = 5.5.
                 If intCount = 1 Then

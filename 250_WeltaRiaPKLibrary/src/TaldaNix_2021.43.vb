@@ -182,8 +182,8 @@ Partial Public Class TaldaNix_2021
             sTempComponentLookup = sArray(0)
         End If
 
-        dRoughOpeningHeight = CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
-        dRoughOpeningWidth = CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
+        dRoughOpeningHeight = CSSharedFunctions.CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
+        dRoughOpeningWidth = CSSharedFunctions.CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
 
         dComponentLengthFt = 0
         dCoreHeight = 0
@@ -259,7 +259,7 @@ Partial Public Class TaldaNix_2021
             If bNeedCasingPart = True Then
 
                 If bIsStandaloneCP = False Then
-                    dUnit = CustomValue("GetSMGOverallROWidth", oCommon, oWindow)
+                    dUnit = CSSharedFunctions.CustomValue("GetSMGOverallROWidth", oCommon, oWindow)
                     sQuestion = "Length1"
                     dComponentLengthFt = CustomValue("ReturnComponentPartLength1", oCommon, oWindow)
                     sQuestion = "Length2"

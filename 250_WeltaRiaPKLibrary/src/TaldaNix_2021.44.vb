@@ -73,12 +73,12 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
         sNCPIndra2800 = "Yes"
 
         'NCP Finds Common Grid Heights and Widths
-        fNCPGridWidth = CustomValue("GetSMGOverallROWidth", oCommon, oWindow)
-        fNCPGridHeight = CustomValue("GetSMGOverallROHeight", oCommon, oWindow)
+        fNCPGridWidth = CSSharedFunctions.CustomValue("GetSMGOverallROWidth", oCommon, oWindow)
+        fNCPGridHeight = CSSharedFunctions.CustomValue("GetSMGOverallROHeight", oCommon, oWindow)
 
         'NCP will find out whether the grid has components on 3 sides or 4 sides
-        fNCPGridPerFt3Sides = CustomValue("CalculateSMGOverallRoughOpeningPerFt3Sides", oCommon, oWindow)
-        fNCPGridPerFt4Sides = CustomValue("CalculateSMGOverallRoughOpeningPerFt4Sides", oCommon, oWindow)
+        fNCPGridPerFt3Sides = CSSharedFunctions.CustomValue("CalculateSMGOverallRoughOpeningPerFt3Sides", oCommon, oWindow)
+        fNCPGridPerFt4Sides = CSSharedFunctions.CustomValue("CalculateSMGOverallRoughOpeningPerFt4Sides", oCommon, oWindow)
 
         fNCPHardwarePrice = 0
 
@@ -244,8 +244,8 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
         'Instead of trying to use ACI, find the "Quantity_Window_Units" variable from here instead (quantity node of unit)
         fSashComponentsQty = oWindow.ParentCommon.WindowSets(0).ParentWindowGroup.Quantity
 
-        fSashComponentsCommSpcHeight = CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
-        fSashComponentsCommSpcWidth = CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
+        fSashComponentsCommSpcHeight = CSSharedFunctions.CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
+        fSashComponentsCommSpcWidth = CSSharedFunctions.CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
 
         fSashComponentsMultiplierHeight = 0
         fSashComponentsMultiplierWidth = 0
@@ -421,8 +421,8 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
             End If
         End If
 
-        fWeatherstripGasketInCommSpcW = CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
-        fWeatherstripGasketInCommSpcH = CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
+        fWeatherstripGasketInCommSpcW = CSSharedFunctions.CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
+        fWeatherstripGasketInCommSpcH = CSSharedFunctions.CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
 
         fWeatherstripGasketInInches = 0
 

@@ -89,8 +89,8 @@ Partial Public Class TaldaNix_2021
         Dim GS_ht, GS_wd As Single
 
         ' Triple and picture sliders size their bead from the rough opening, not the sash.
-        roww = CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
-        rowh = CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
+        roww = CSSharedFunctions.CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
+        rowh = CSSharedFunctions.CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
         tmphor = 0 : tmpvert = 0
         ccbw = 0 : chbw = 0
 
@@ -109,8 +109,8 @@ Partial Public Class TaldaNix_2021
         ' Exterior doors take their size from the next largest glass size, replacing any sash size
         ' read above.
         If IsExteriorDoor Then
-            GS_wd = CustomValue("GetNextLargestGSWidth", oCommon, oWindow)
-            GS_ht = CustomValue("GetNextLargestGSHeight", oCommon, oWindow)
+            GS_wd = CSSharedFunctions.CustomValue("GetNextLargestGSWidth", oCommon, oWindow)
+            GS_ht = CSSharedFunctions.CustomValue("GetNextLargestGSHeight", oCommon, oWindow)
             kbwh = GS_wd
             kbww = GS_ht
         End If

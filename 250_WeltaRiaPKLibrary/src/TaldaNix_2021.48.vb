@@ -100,8 +100,8 @@ Partial Public Class TaldaNix_2021
         Dim blnFoldingWindow As Boolean = CC_IsFoldingWindow(oWindow)
         Dim blnFoldingDoorOrWindow As Boolean = CC_IsFoldingDoorOrWindow(oWindow)
 
-        Dim lngRO_Height As Single = CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
-        Dim lngRO_Width As Single = CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
+        Dim lngRO_Height As Single = CSSharedFunctions.CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
+        Dim lngRO_Width As Single = CSSharedFunctions.CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
 
         Dim decHead, decLeft, decRight, decSill As Single
         decHead = 0
@@ -126,12 +126,12 @@ Partial Public Class TaldaNix_2021
         Dim blnCC_MultiWideCasementPricing As Boolean = CC_MultiWideCasementPricing(oWindow)
         Dim blnIsStandardAwning As Boolean = CC_IsStandardAwningMull(oWindow)
         Dim DecOverallBoxSizePerFtQty As Single
-        DecOverallBoxSizePerFtQty = CustomValue("CalculateSMGOverallBoxSizePerFt", oCommon, oWindow)
+        DecOverallBoxSizePerFtQty = CSSharedFunctions.CustomValue("CalculateSMGOverallBoxSizePerFt", oCommon, oWindow)
         Dim lngMullBoxWidth, lngMullBoxHeight, lngOverallUDWidth As Single
-        lngMullBoxWidth = CustomValue("CalculateSMGMullBoxWidth", oCommon, oWindow)
-        lngMullBoxHeight = CustomValue("CalculateSMGMullBoxHeight", oCommon, oWindow)
+        lngMullBoxWidth = CSSharedFunctions.CustomValue("CalculateSMGMullBoxWidth", oCommon, oWindow)
+        lngMullBoxHeight = CSSharedFunctions.CustomValue("CalculateSMGMullBoxHeight", oCommon, oWindow)
 
-        lngOverallUDWidth = CustomValue("GetSMGOverallUDWidth", oCommon, oWindow)
+        lngOverallUDWidth = CSSharedFunctions.CustomValue("GetSMGOverallUDWidth", oCommon, oWindow)
 
         Dim lngUnitWidth, lngUnitHeight As Single
         lngUnitWidth = oWindow.Width

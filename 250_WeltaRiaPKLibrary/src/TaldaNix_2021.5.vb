@@ -67,7 +67,7 @@ Partial Public Class TaldaNix_2021
                                 '1367 Special Case: Drip cap is not covered when a "None" is selected for the trim option
                                 dPriceEach = 0
                                 sMullProfile = ""
-                                dSMGMullBoxWidth = CustomValue("CalculateSMGMullBoxWidth", oCommon, oWindow)
+                                dSMGMullBoxWidth = CSSharedFunctions.CustomValue("CalculateSMGMullBoxWidth", oCommon, oWindow)
                                 sBaseColor = GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Base Color")
                                 sFrameExtColor = GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Exterior Film Frame Color")
                                 ' The profile key is the base colour when there is no exterior
@@ -159,7 +159,7 @@ Partial Public Class TaldaNix_2021
 
                 ' Lengths are summed over every window in the group, not just the first, so the
                 ' whole mulled run is priced on this one call.
-                dMullLengthTotal += CustomValue("ReturnManawaDripCapLengthPerUnit", oCommon, oAWindow)
+                dMullLengthTotal += CSSharedFunctions.CustomValue("ReturnManawaDripCapLengthPerUnit", oCommon, oAWindow)
 
             Next oAWindow
 
@@ -509,8 +509,8 @@ Partial Public Class TaldaNix_2021
         Dim iNumVent As Object
         ' Both counts are Object and are compared and multiplied late bound. A count of zero or
         ' less means that kind of sash adds nothing in the casement sections.
-        iNumStat = CustomValue("ReturnNumberStat", oCommon, oParentWindow)
-        iNumVent = CustomValue("ReturnNumberVenting", oCommon, oParentWindow)
+        iNumStat = CSSharedFunctions.CustomValue("ReturnNumberStat", oCommon, oParentWindow)
+        iNumVent = CSSharedFunctions.CustomValue("ReturnNumberVenting", oCommon, oParentWindow)
 
 
         'RADIUS DOUBLE & SINGLE HUNG

@@ -233,15 +233,15 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
             ' These two hardware lines take their cost from custom values instead of the item
             ' master. Their overhead is still read from the item master by the same code.
             If strPartNumber = "Hardware-Baldwin" Then
-                sngMetalCost = CustomValue("GetBaldwinHardwareCost", oWindow.ParentCommon, oWindow)
+                sngMetalCost = CSSharedFunctions.CustomValue("GetBaldwinHardwareCost", oWindow.ParentCommon, oWindow)
                 ' Panels exactly "2 1/8"" or "2 1/4"", inch mark included, add the extender cost.
                 If strPanelThickness = "2 1/8""" Or strPanelThickness = "2 1/4""" Then
-                    sngMetalCost = sngMetalCost + CustomValue("GetBaldwinHardwareExtenderCost", oWindow.ParentCommon, oWindow)
+                    sngMetalCost = sngMetalCost + CSSharedFunctions.CustomValue("GetBaldwinHardwareExtenderCost", oWindow.ParentCommon, oWindow)
                 End If
             ElseIf strPartNumber = "Hardware-AshleyNorton" Then
-                sngMetalCost = CustomValue("GetAshleyNortonHardwareCost", oWindow.ParentCommon, oWindow)
+                sngMetalCost = CSSharedFunctions.CustomValue("GetAshleyNortonHardwareCost", oWindow.ParentCommon, oWindow)
                 If strPanelThickness = "2 1/8""" Or strPanelThickness = "2 1/4""" Then
-                    sngMetalCost = sngMetalCost + CustomValue("GetAshleyNortonHardwareExtenderCost", oWindow.ParentCommon, oWindow)
+                    sngMetalCost = sngMetalCost + CSSharedFunctions.CustomValue("GetAshleyNortonHardwareExtenderCost", oWindow.ParentCommon, oWindow)
                 End If
             Else
                 Dim oMaterialCostDataSet As DataTable = Nothing

@@ -208,8 +208,8 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
             End If
         End If
 
-        NextLargestBSWidth = CustomValue("GetNextLargestBSWidth", Nothing, oWindow)
-        NextLargestBSHeight = CustomValue("GetNextLargestBSHeight", Nothing, oWindow)
+        NextLargestBSWidth = CSSharedFunctions.CustomValue("GetNextLargestBSWidth", Nothing, oWindow)
+        NextLargestBSHeight = CSSharedFunctions.CustomValue("GetNextLargestBSHeight", Nothing, oWindow)
 
         ' Each dimension gets 0.5 added before pricing. Example: 35.5 wide by 59.5 high gives 36 +
         ' 60 = 96 united inches, a GrossWidth of 36 and an ActualWidth of 36. StdWidth and
@@ -292,8 +292,8 @@ Partial Public Class TaldaNix_2021 : Inherits VSAPKLibrary
             End If
         End If
 
-        RO1Width = CustomValue("GetRoughOpeningWidth", ocommon, oLooseUnitHeight)
-        RO1Height = CustomValue("GetRoughOpeningHeight", ocommon, oLooseUnitHeight)
+        RO1Width = CSSharedFunctions.CustomValue("GetRoughOpeningWidth", ocommon, oLooseUnitHeight)
+        RO1Height = CSSharedFunctions.CustomValue("GetRoughOpeningHeight", ocommon, oLooseUnitHeight)
         GlazingBeadLength = (RO1Width + RO1Height) * 2 / 12
 
         ' The rectangle formula is quadratic in united inches, and only the squared term

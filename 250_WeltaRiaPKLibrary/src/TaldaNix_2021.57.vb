@@ -123,8 +123,8 @@ Partial Public Class TaldaNix_2021
         Dim sLineItemSUName As String = ""
         Dim sNominalSize As String = ""
         '=====================================================================
-        objStatCount = CustomValue("ReturnNumberStatCSMultiWide", oCommon, oWindow)
-        objVentCount = CustomValue("ReturnNumberVentingCSMultiWide", oCommon, oWindow)
+        objStatCount = CSSharedFunctions.CustomValue("ReturnNumberStatCSMultiWide", oCommon, oWindow)
+        objVentCount = CSSharedFunctions.CustomValue("ReturnNumberVentingCSMultiWide", oCommon, oWindow)
 
         blnfIsMultiWide = False
 
@@ -146,8 +146,8 @@ Partial Public Class TaldaNix_2021
         '=====================================================================
         'Are we SUPER-SIZING?
 
-        objNextLargestWidth = CustomValue("GetNextLargestBSWidth", Nothing, oWindow)
-        objNextLargestHeight = CustomValue("GetNextLargestBSHeight", Nothing, oWindow)
+        objNextLargestWidth = CSSharedFunctions.CustomValue("GetNextLargestBSWidth", Nothing, oWindow)
+        objNextLargestHeight = CSSharedFunctions.CustomValue("GetNextLargestBSHeight", Nothing, oWindow)
         '=====================================================================
 
         sngCarry3 = oGlassUnit.Width + oGlassUnit.Height
@@ -532,8 +532,8 @@ Partial Public Class TaldaNix_2021
 
         sFrench = ""
         sNominalSize = ""
-        objStatCount = CustomValue("ReturnNumberStatCSMultiWide", oCommon, oWindow)
-        objVentCount = CustomValue("ReturnNumberVentingCSMultiWide", oCommon, oWindow)
+        objStatCount = CSSharedFunctions.CustomValue("ReturnNumberStatCSMultiWide", oCommon, oWindow)
+        objVentCount = CSSharedFunctions.CustomValue("ReturnNumberVentingCSMultiWide", oCommon, oWindow)
 
         blnfIsMultiWide = False
 
@@ -555,8 +555,8 @@ Partial Public Class TaldaNix_2021
 
         '=====================================================================
         'Are we SUPER-SIZING?
-        objNextLargestWidth = CustomValue("GetNextLargestBSWidth", Nothing, oWindow)
-        objNextLargestHeight = CustomValue("GetNextLargestBSHeight", Nothing, oWindow)
+        objNextLargestWidth = CSSharedFunctions.CustomValue("GetNextLargestBSWidth", Nothing, oWindow)
+        objNextLargestHeight = CSSharedFunctions.CustomValue("GetNextLargestBSHeight", Nothing, oWindow)
 
 
         'the Width could be one of the Center Pickture, the Extra Pricing, the stack sizes, the Transom BS Sizing

@@ -92,8 +92,8 @@ Partial Public Class TaldaNix_2021
         ' -----------------------------------------------------------------------------
         ' Get OSMP,OSMW, OSMH
         ' ----------------------------------------------------------------------------
-        dOSMW = CustomValue("ReturnScreenOSMW", oCommon, oWindow)
-        dOSMH = CustomValue("ReturnScreenOSMH", oCommon, oWindow)
+        dOSMW = CSSharedFunctions.CustomValue("ReturnScreenOSMW", oCommon, oWindow)
+        dOSMH = CSSharedFunctions.CustomValue("ReturnScreenOSMH", oCommon, oWindow)
         ' Half perimeter. Example: 30 wide by 60 high gives 90, so the cubic term uses 729000 and
         ' the square term 8100.
         dOSMP = dOSMW + dOSMH
@@ -444,7 +444,7 @@ Partial Public Class TaldaNix_2021
                 End If
             End If
 
-            CalculatedScreenSize = CustomValue("CalculateScreenOSMPerimeterFt", ocommon, oParent)
+            CalculatedScreenSize = CSSharedFunctions.CustomValue("CalculateScreenOSMPerimeterFt", ocommon, oParent)
             ' The perimeter is rounded to 0.01 ft before it is halved and turned into inches.
             CalculatedScreenSize = SharedLibrary.MathHelpers.Round(CalculatedScreenSize, 0.01, TormeVex.GeneralMath.RoundDirection.Closest)
 

@@ -121,7 +121,7 @@ Partial Public Class TaldaNix_2021
 
         bIsSwingingDoorWTransom = CC_IsSwingingDoorTransom(oWindow)
 
-        sglLinearFt = CustomValue("CalculateBoxSizePerFt", oCommon, oWindow)
+        sglLinearFt = CSSharedFunctions.CustomValue("CalculateBoxSizePerFt", oCommon, oWindow)
 
         sParent2Desc = "Standard"
         sParent1Desc = "-"

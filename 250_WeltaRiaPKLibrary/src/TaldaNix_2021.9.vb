@@ -109,8 +109,8 @@ Partial Public Class TaldaNix_2021
         ' 12.29.
         sqft = (oWindow.Width + 0.5) * (oWindow.Height + 0.5) / 144.0
 
-        Dim bsWidth = CustomValue("GetNextLargestBSWidth", Nothing, oParent)
-        Dim bsHeight = CustomValue("GetNextLargestBSHeight", Nothing, oParent)
+        Dim bsWidth = CSSharedFunctions.CustomValue("GetNextLargestBSWidth", Nothing, oParent)
+        Dim bsHeight = CSSharedFunctions.CustomValue("GetNextLargestBSHeight", Nothing, oParent)
         ' Only an exact "Insulated" or "Single Glazed" answer, or any loose frame, prices on
         ' the INS row; everything else uses HK. The two checks below run afterwards and
         ' override either with NO.

@@ -92,10 +92,10 @@ Partial Public Class TaldaNix_2021
         ExtCasingFinType = GetQuestionCurrentBackEndValue(vsaWrap, "Casing-Jambs-Trim", "Exterior Casing/Accessories")
 
         CompPartSeries = oWindow.SeriesName
-        WindowWidth = CustomValue("GetSMGOverallROWidth", oCommon, oWindow)
-        WindowHeight = CustomValue("GetSMGOverallROHeight", oCommon, oWindow)
-        FlatArea = CustomValue("CalculateSMGOverallRoughOpeningPerFt3Sides", oCommon, oWindow)
-        ProfileArea = CustomValue("CalculateSMGOverallRoughOpeningPerFt4Sides", oCommon, oWindow)
+        WindowWidth = CSSharedFunctions.CustomValue("GetSMGOverallROWidth", oCommon, oWindow)
+        WindowHeight = CSSharedFunctions.CustomValue("GetSMGOverallROHeight", oCommon, oWindow)
+        FlatArea = CSSharedFunctions.CustomValue("CalculateSMGOverallRoughOpeningPerFt3Sides", oCommon, oWindow)
+        ProfileArea = CSSharedFunctions.CustomValue("CalculateSMGOverallRoughOpeningPerFt4Sides", oCommon, oWindow)
         BackFinish_Height = 0
 
         Dim StopsOperatorCover As Boolean = CC_IsComponentPartsStopsOperatorCover(oWindow)
@@ -125,12 +125,12 @@ Partial Public Class TaldaNix_2021
 #End Region
 #Region "Mull_SMG Lookups"
         ' Back finish sizes come from the sub mull group and feed only Run_Width.
-        BackFinish_Width = CustomValue("CalculateSMGMullBoxWidth", oCommon, oMullWindow)
-        BackFinish_Height = CustomValue("CalculateSMGMullBoxHeight", oCommon, oMullWindow)
+        BackFinish_Width = CSSharedFunctions.CustomValue("CalculateSMGMullBoxWidth", oCommon, oMullWindow)
+        BackFinish_Height = CSSharedFunctions.CustomValue("CalculateSMGMullBoxHeight", oCommon, oMullWindow)
 #End Region
 #Region "Standalone_SMG Look Ups"
-        Dim dblWindowHeight As Single = CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
-        Dim dblWindowWidth As Single = CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
+        Dim dblWindowHeight As Single = CSSharedFunctions.CustomValue("GetRoughOpeningHeight", oCommon, oWindow)
+        Dim dblWindowWidth As Single = CSSharedFunctions.CustomValue("GetRoughOpeningWidth", oCommon, oWindow)
         Dim VinylRunWidth As Single = 0
         Dim Length1BackFinish As Single = 0
         Dim Length2BackFinish As Single = 0
@@ -158,7 +158,7 @@ Partial Public Class TaldaNix_2021
         If VinylHod = False Or ((ExtensionJambs Or IntCasings) And CompPartSeries.Contains("Forgent")) Then
             If StandAloneComponentPart = False Then
 #Region "Standard Build-outs - SMG, Low-E3, Accessory and Service Parts"
-                WindowWidth = CustomValue("GetSMGOverallROWidth", oCommon, oWindow)
+                WindowWidth = CSSharedFunctions.CustomValue("GetSMGOverallROWidth", oCommon, oWindow)
 
                 Run_Width = 0
                 ' Default run is both back finish sizes plus 0.5 each, e.g. 36 and 48 give 85;

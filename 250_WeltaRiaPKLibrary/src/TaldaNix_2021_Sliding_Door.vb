@@ -229,7 +229,7 @@ Partial Public Class TaldaNix_2021
         End If
 
         ' BoxSizePerLnFt is used only for the special radius perimeter charge.
-        BoxSizePerLnFt = CustomValue("CalculateBoxSizePerFt", oCommon, oWindow)
+        BoxSizePerLnFt = CSSharedFunctions.CustomValue("CalculateBoxSizePerFt", oCommon, oWindow)
 
         ' Area uses an allowance of 4 on the width and 3 on the height. For example, a 30 by
         ' 24 sash gives 34*27/144 = 6.375 sq ft.
@@ -239,11 +239,11 @@ Partial Public Class TaldaNix_2021
         cBoxSizePerLnFt = BoxSizePerLnFt
 
         ' BoxSizeSqFt is used only for the special radius area charge.
-        BoxSizeSqFt = CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
+        BoxSizeSqFt = CSSharedFunctions.CustomValue("CalculateBoxSizeSqFt", oCommon, oWindow)
         cBoxSizeSqFt = BoxSizeSqFt
 
-        SashOSMWidth = CustomValue("CalculateSashOSMWidth", Nothing, oWindow)
-        SashOSMHeight = CustomValue("CalculateSashOSMHeight", Nothing, oWindow)
+        SashOSMWidth = CSSharedFunctions.CustomValue("CalculateSashOSMWidth", Nothing, oWindow)
+        SashOSMHeight = CSSharedFunctions.CustomValue("CalculateSashOSMHeight", Nothing, oWindow)
         ' Push Out casements take the unit size minus 1.875 on each side instead of the
         ' calculated sash size. For example, 30 by 48 becomes 28.125 by 46.125.
         If IsCasement = True And CStr(PricingModel) = "Push Out" Then
@@ -790,7 +790,7 @@ Partial Public Class TaldaNix_2021
                             SashCharge = MathHelpers.Round(SashCharge, 0.1, GeneralMath.RoundDirection.AwayFromZero)
 
                             If CStr(PricingModel) = "Sterling" Or CStr(PricingModel) = "EP Sterling" Or IsPocketWindow = True Then
-                                SqFrameFeet = CustomValue("CalculateSquareFootBoxsizeTopSash", oCommon, oWindow)
+                                SqFrameFeet = CSSharedFunctions.CustomValue("CalculateSquareFootBoxsizeTopSash", oCommon, oWindow)
                                 BoxSize = " "
                                 ' Box size bands are: up to 13.44 is A, up to 15.33 is B,
                                 ' otherwise C. For example, 14.0 is B. Half of that band's
@@ -826,7 +826,7 @@ Partial Public Class TaldaNix_2021
                             SashCharge = MathHelpers.Round(SashCharge, 0.1, GeneralMath.RoundDirection.AwayFromZero)
 
                             If CStr(PricingModel) = "Sterling" Or CStr(PricingModel) = "EP Sterling" Or IsPocketWindow = True Then
-                                SqFrameFeetBtm = CustomValue("CalculateSquareFootBoxsizeBtmSash", oCommon, oWindow)
+                                SqFrameFeetBtm = CSSharedFunctions.CustomValue("CalculateSquareFootBoxsizeBtmSash", oCommon, oWindow)
                                 BoxSizeBtm = " "
                                 If SqFrameFeetBtm <= 13.44 Then
                                     BoxSizeBtm = "A"

@@ -150,7 +150,7 @@ Partial Public Class Pricing_MM_2021
             If Not oWindow.ParentWindowset Is Nothing Then If Not oWindow.ParentWindowset.LayoutQuestions.Item("Number of Panels Wide") Is Nothing Then num_Wide = oWindow.ParentWindowset.LayoutQuestions.Item("Number of Panels Wide").CurrentFloatValue
             width = oWindow.Width
             height = oWindow.Height
-            fBufferedOrPremiumUDWidth = CustomValue("GetSMGOverallUDWidth", oCommon, oParentWindow)
+            fBufferedOrPremiumUDWidth = CSSharedFunctions.CustomValue("GetSMGOverallUDWidth", oCommon, oParentWindow)
 
             '2015 SERIES UPDATE
             If oWindow.SeriesName = "Heritage Series" Or oWindow.SeriesName = "Ultra Series" Or oWindow.SeriesName = "Classic Series" Or oWindow.SeriesName = "VistaLuxe Collection" Then

@@ -269,7 +269,7 @@ Partial Public Class Pricing_MM_2021
             If blnIsSUCenter Then
                 ' When only the center sash is selected, the center sash width replaces the
                 ' lite width. The height still comes from the lite.
-                ActualGSWidth = CustomValue("CalculateCenterSashOSMWidth", Nothing, oWindow)
+                ActualGSWidth = CSSharedFunctions.CustomValue("CalculateCenterSashOSMWidth", Nothing, oWindow)
             End If
 
         End If
@@ -314,28 +314,28 @@ Partial Public Class Pricing_MM_2021
         End If
 
         If IsDoubleHung Or IsSingleHung Or IsPocketWindow Or IsSashKit Then
-            TopSashOSMWidth = CustomValue("CalculateTopSashOSMWidth", Nothing, oWindow)
-            BottomSashOSMWidth = CustomValue("CalculateBottomSashOSMWidth", Nothing, oWindow)
-            TopSashOSMHeight = CustomValue("CalculateTopSashOSMHeight", Nothing, oWindow)
-            BottomSashOSMHeight = CustomValue("CalculateBottomSashOSMHeight", Nothing, oWindow)
-            GSWidth = CustomValue("GetNextLargestGSWidth", oCommon, oWindow)
-            GSTopHeight = CustomValue("GetNextLargestTopGSHeight", oCommon, oWindow)
-            GSBottomHeight = CustomValue("GetNextLargestBottomGSHeight", oCommon, oWindow)
+            TopSashOSMWidth = CSSharedFunctions.CustomValue("CalculateTopSashOSMWidth", Nothing, oWindow)
+            BottomSashOSMWidth = CSSharedFunctions.CustomValue("CalculateBottomSashOSMWidth", Nothing, oWindow)
+            TopSashOSMHeight = CSSharedFunctions.CustomValue("CalculateTopSashOSMHeight", Nothing, oWindow)
+            BottomSashOSMHeight = CSSharedFunctions.CustomValue("CalculateBottomSashOSMHeight", Nothing, oWindow)
+            GSWidth = CSSharedFunctions.CustomValue("GetNextLargestGSWidth", oCommon, oWindow)
+            GSTopHeight = CSSharedFunctions.CustomValue("GetNextLargestTopGSHeight", oCommon, oWindow)
+            GSBottomHeight = CSSharedFunctions.CustomValue("GetNextLargestBottomGSHeight", oCommon, oWindow)
         End If
 
         If IsCasementGroup Or IsAwning Or IsCasementTransomPicture Or IsInswingCasement Or IsSwingingDoorTransom Or IsSlidingDoorTransom Or IsDoubleSingleHungStudio Or IsDoubleSingleHungTransom Or IsTiltTurn Or (IsExteriorDoor And strSashMaterial = "Fiberglass") Then
-            ActualSashOSMWidth = CustomValue("CalculateSashOSMWidth", Nothing, oWindow)
-            ActualSashOSMHeight = CustomValue("CalculateSashOSMHeight", Nothing, oWindow)
+            ActualSashOSMWidth = CSSharedFunctions.CustomValue("CalculateSashOSMWidth", Nothing, oWindow)
+            ActualSashOSMHeight = CSSharedFunctions.CustomValue("CalculateSashOSMHeight", Nothing, oWindow)
         End If
 
         If IsDoubleSlider Or IsSingleSliding Or IsDoubleSliding Or IsWindowInswingFrenchCasement Or IsFrenchCasement Or (IsTripleSlider Or IsTripleSliding Or IsQuadSliding And (blnIsSULeftandRight Or blnIsSULeft Or blnIsSURight Or blnIsSUAll)) Then
-            FlankerSashOSMWidth = CustomValue("CalculateFlankerSashOSMWidth", Nothing, oWindow)
-            FlankerSashOSMHeight = CustomValue("CalculateFlankerSashOSMHeight", Nothing, oWindow)
+            FlankerSashOSMWidth = CSSharedFunctions.CustomValue("CalculateFlankerSashOSMWidth", Nothing, oWindow)
+            FlankerSashOSMHeight = CSSharedFunctions.CustomValue("CalculateFlankerSashOSMHeight", Nothing, oWindow)
         End If
 
         If IsTripleSlider Or IsTripleSliding Or IsQuadSliding And (blnIsSUCenter Or blnIsSUAll) Then
-            CenterSashOSMWidth = CustomValue("CalculateCenterSashOSMWidth", Nothing, oWindow)
-            CenterSashOSMHeight = CustomValue("CalculateCenterSashOSMHeight", Nothing, oWindow)
+            CenterSashOSMWidth = CSSharedFunctions.CustomValue("CalculateCenterSashOSMWidth", Nothing, oWindow)
+            CenterSashOSMHeight = CSSharedFunctions.CustomValue("CalculateCenterSashOSMHeight", Nothing, oWindow)
         End If
 
 

@@ -166,8 +166,8 @@ Partial Public Class Pricing_MM_2021
         If Not oTopUnit.ParentWindowset Is Nothing AndAlso Not oTopUnit.ParentWindowset.LayoutQuestions("Number of Panels Wide") Is Nothing Then
             iPanelsWide = oTopUnit.ParentWindowset.LayoutQuestions("Number of Panels Wide").CurrentFloatValue
         End If
-        Dim dRoughOpeningWidth As Double = CustomValue("GetRoughOpeningWidth", oCommon, oTopUnit)
-        Dim dRoughOpeningHeight As Double = CustomValue("GetRoughOpeningHeight", oCommon, oTopUnit)
+        Dim dRoughOpeningWidth As Double = CSSharedFunctions.CustomValue("GetRoughOpeningWidth", oCommon, oTopUnit)
+        Dim dRoughOpeningHeight As Double = CSSharedFunctions.CustomValue("GetRoughOpeningHeight", oCommon, oTopUnit)
 
         Dim dSpacers As Double = 0.0
         ' Rough opening area in square feet, which is the quantity every per-foot lookup below
@@ -180,7 +180,7 @@ Partial Public Class Pricing_MM_2021
         Dim dGlassHeight As Double = 0.0
         dGlassWidth = Round(oGlassSU.Width, 0.0001)
         dGlassHeight = Round(oGlassSU.Height, 0.0001)
-        Dim dGlassBaseCost As Double = CustomValue("CalculateGlassBaseCost", oCommon, oGlassSU)
+        Dim dGlassBaseCost As Double = CSSharedFunctions.CustomValue("CalculateGlassBaseCost", oCommon, oGlassSU)
         Dim dSlidingDoorExtraDoorGlass As Double = 0.0
 
         ' The area is shared out across sashes or panels so that each glass subunit is charged

@@ -170,11 +170,11 @@ Partial Public Class Pricing_MM_2021
 
         strCasingInterior = GetQuestionCurrentBackEndValue(CType(wrapping, VSAWrapping), "Casing-Jambs-Trim", "Exterior Casing/Accessories", True)
         strParentWrapWhichPiece = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Which Piece", True)
-        nMasterWidths = CustomValue("GetSMGOverallROWidth", oCommon, oWindow)
-        Dim nMasterHeight As Single = CustomValue("GetSMGOverallROHeight", oCommon, oWindow)
+        nMasterWidths = CSSharedFunctions.CustomValue("GetSMGOverallROWidth", oCommon, oWindow)
+        Dim nMasterHeight As Single = CSSharedFunctions.CustomValue("GetSMGOverallROHeight", oCommon, oWindow)
 
-        Dim nFramingFeetRate As Single = CustomValue("CalculateSMGOverallRoughOpeningPerFt3Sides", oCommon, oWindow)
-        Dim n4SidesRate As Single = CustomValue("CalculateSMGOverallRoughOpeningPerFt4Sides", oCommon, oWindow)
+        Dim nFramingFeetRate As Single = CSSharedFunctions.CustomValue("CalculateSMGOverallRoughOpeningPerFt3Sides", oCommon, oWindow)
+        Dim n4SidesRate As Single = CSSharedFunctions.CustomValue("CalculateSMGOverallRoughOpeningPerFt4Sides", oCommon, oWindow)
         bDoor = False
         bWindow = False
         For Each thisWindow In parentSMG.WIDs

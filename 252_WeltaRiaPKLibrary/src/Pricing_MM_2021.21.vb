@@ -368,7 +368,7 @@ Partial Public Class Pricing_MM_2021 : Inherits VSAPKLibrary
 
         ' The overall bow or bay width is in inches and is converted to feet. For example, 96
         ' in is 8 ft, and at 5.00 per foot that gives 40.00 per board.
-        Dim fTotalBowStackWidth As Single = CustomValue("GetOverallBSWidth", oCommon, oTopParentWindow)
+        Dim fTotalBowStackWidth As Single = CSSharedFunctions.CustomValue("GetOverallBSWidth", oCommon, oTopParentWindow)
         Dim fTotalStackWidth As Single = fTotalBowStackWidth / 12
 
         Dim fSinglePrice As Single = oWindow.LookupPricingAttr(sInteriorFrameFinish, "579", "Wide", "-", iPriceBookId)

@@ -89,8 +89,8 @@ Partial Public Class Pricing_RH_2021
 
             ' Casing size comes from the mull box of the top-level window, so the whole mulled
             ' assembly is measured, not this subunit.
-            Dim CasingWidth As Single = CustomValue("CalculateSMGMullBoxWidth", oCommon, oWLParent)
-            Dim CasingHeight As Single = CustomValue("CalculateSMGMullBoxHeight", oCommon, oWLParent)
+            Dim CasingWidth As Single = CSSharedFunctions.CustomValue("CalculateSMGMullBoxWidth", oCommon, oWLParent)
+            Dim CasingHeight As Single = CSSharedFunctions.CustomValue("CalculateSMGMullBoxHeight", oCommon, oWLParent)
 
             ' Jumping to SkipRestOfCode leaves the function without a Return, so an exterior
             ' door with casing corners prices at 0, the Single default.
@@ -178,7 +178,7 @@ Partial Public Class Pricing_RH_2021
             ' gives 24.
             fltMultiplier = oWLParent.LookupPricingAttr("Installation Clips Cost Multiplier", "1667", "-", "-", iPriceBookID)
             fltAddedPrice = oWLParent.LookupPricingAttr("Yes", "1669", "-", "-", iPriceBookID)
-            fltPartQTY = CustomValue("VivanteInstallationClipQty", oCommon, oWLParent)
+            fltPartQTY = CSSharedFunctions.CustomValue("VivanteInstallationClipQty", oCommon, oWLParent)
             fltTotalPrice = fltAddedPrice * fltPartQTY * fltMultiplier
             fltTotalPrice = MathHelpers.Round(fltTotalPrice, 1)
 

@@ -174,7 +174,7 @@ Partial Public Class Pricing_RH_2021 : Inherits VSAPKLibrary
     If sReplacementPrep.Contains("Head Expander") Then
       ' Mull box length in inches times a per-foot rate. 72 in at 10 per foot gives 72 * 10 / 12 =
       ' 60, rounded up to 0.05.
-      Dim dMullBoxLen As Single = CustomValue("CalculateSMGMullBoxWidth", oCommon, oWindow)
+      Dim dMullBoxLen As Single = CSSharedFunctions.CustomValue("CalculateSMGMullBoxWidth", oCommon, oWindow)
       PrepForInstallationPrice += MathHelpers.Round(dMullBoxLen * oCommon.LookupPricingAttr("Yes", "525", "-", "-", nPriceBook) / 12, 0.05, GeneralMath.RoundDirection.Up)
     End If
 

@@ -51,10 +51,10 @@ Partial Public Class Pricing_RH_2021
         Dim sngTotPrice As Single = 0
 
         ' Get the screen width.
-        sngOSMW = CustomValue("ReturnScreenOSMW", oCommon, oWindow)
+        sngOSMW = CSSharedFunctions.CustomValue("ReturnScreenOSMW", oCommon, oWindow)
 
         ' Get the screen height.
-        sngOSMH = CustomValue("ReturnScreenOSMH", oCommon, oWindow)
+        sngOSMH = CSSharedFunctions.CustomValue("ReturnScreenOSMH", oCommon, oWindow)
 
 
         strScreenOperation = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Screen Operation")
@@ -93,7 +93,7 @@ Partial Public Class Pricing_RH_2021
             ElseIf strScreenOperation = "Double" Then
                 ' Double prices each panel with its own width and the shared height, summing
                 ' fabric and frame for both sides.
-                sngOSMW = CustomValue("ReturnFDLeftScreenOSMW", oCommon, oWindow)
+                sngOSMW = CSSharedFunctions.CustomValue("ReturnFDLeftScreenOSMW", oCommon, oWindow)
 
                 FDFabric = LookupDimAttr("Pleated Retractable Sliding Screen " & strScreenFinishColor, "30", sngOSMW, _
                          sngOSMH, bmCode)
@@ -104,7 +104,7 @@ Partial Public Class Pricing_RH_2021
                 sngTotPrice = sngTotPrice + BOM_GetSpecialOrderHardwareBasePrice(LibraryObject, "BSCFD", FrameType)
 
 
-                sngOSMW = CustomValue("ReturnFDRightScreenOSMW", oCommon, oWindow)
+                sngOSMW = CSSharedFunctions.CustomValue("ReturnFDRightScreenOSMW", oCommon, oWindow)
 
                 FDFabric = LookupDimAttr("Pleated Retractable Sliding Screen " & strScreenFinishColor, "30", sngOSMW, _
                          sngOSMH, bmCode)
@@ -154,7 +154,7 @@ Partial Public Class Pricing_RH_2021
         idPriceBook = GetPriceBookID(oWindow.LibraryObject)
 
         ' Get the perimeter of the screen area of the unit.
-        sngPerimeter = CustomValue("CalculateScreenOSMPerimeterFt", oCommon, oWindow)
+        sngPerimeter = CSSharedFunctions.CustomValue("CalculateScreenOSMPerimeterFt", oCommon, oWindow)
 
 
         ' Round Calculate the price rounded to a multiple of 0.05

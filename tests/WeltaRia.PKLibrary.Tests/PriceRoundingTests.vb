@@ -35,4 +35,25 @@ Public Class PriceRoundingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AnEnergyPerformanceAddOverFifteenSquareFeetFromTheSharedFunctionsTakesTheBRate()
+        Using database As New LocalDatabase(
+                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+                "INSERT INTO AttrPricing VALUES (456, 'A', '-', '-', 10, NULL)",
+                "INSERT INTO AttrPricing VALUES (456, 'B', '-', '-', 20, NULL)")
+            Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1015", "TaldaNix_2021", 0), WeltaRia.PKLibrary.TaldaNix_2021)
+            Dim unit As New Window With {.ParentWrapping = New VSAWrapping}
+            DirectCast(unit, AVSAObject).DataAccess = database.Open()
+            Dim windowset As New Windowset
+            windowset.Windows.Add(unit)
+            DirectCast(unit, AWindow).ParentWindowset = windowset
+            DirectCast(unit, AWindow).Width = 48
+            DirectCast(unit, AWindow).Height = 60
+
+            ' 48 x 60 is 20 sq ft, over 15: the B rate.
+            Assert.Equal(20.0F, pricing.CustomValue("ReturnEnergyPerformanceAdd", New VSACommon, unit))
+        End Using
+    End Sub
+
 End Class
