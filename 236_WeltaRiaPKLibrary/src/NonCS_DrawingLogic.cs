@@ -335,7 +335,7 @@ namespace WeltaRia.PKLibrary
                 case TipToTipTypes.FO:
                     break;
 
-                case TipToTipTypes.BM:
+                case TipToTipTypes.BrickMould:
                     DimLineText = DataAccess.GetStandardPKMessageTranslation(2001, "BM");
                     break;
 
