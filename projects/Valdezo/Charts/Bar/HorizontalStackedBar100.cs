@@ -9,10 +9,7 @@ namespace Valdezo.Charts.Bar
 		protected override void MapData(IValdezoData data)
 		{
 			base.MapData(data);
-			total = new float[datapoint.GetLength(1)];
-			for (int j = 0; j < total.Length; j++)
-				for (int i = 0; i < datapoint.GetLength(0); i++)
-					total[j] += datapoint[i, j];
+			total = CategoryTotals(datapoint);
 			for (int i = 0; i < datapoint.GetLength(0); i++)
 				for (int j = 0; j < total.Length; j++)
 					if (total[j] != 0) datapoint[i, j] = Data2Percent(datapoint[i, j], total[j]);
