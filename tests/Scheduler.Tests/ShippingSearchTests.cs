@@ -110,10 +110,12 @@ namespace ZALDETIA.SchedulerNET.Tests
         [Fact]
         public void AShippingSearchTakingInClientsIsRefusedUntilAClientIsPicked()
         {
+            Form search = null;
             List<string> dialogs = MessageBoxCloser.Answer(() => m_oWindow.OpenScreen("Shipping/Work Order Shipping Search"), dialog =>
             {
                 if (!(dialog is FormSearchShippingWO))
                     return DialogResult.OK;
+                search = dialog;
                 dialog.BeginInvoke((Action)(() =>
                 {
                     Find<ComboBox>(dialog, "cbxClients").SelectedIndex = (int)BasicSearchTypes.Include;
@@ -124,6 +126,8 @@ namespace ZALDETIA.SchedulerNET.Tests
                 return DialogResult.None;
             });
 
+            // The closed dialog is disposed here: left to the finalizer, Mono lays its owner out after GDI+ has gone.
+            search.Dispose();
             Assert.Contains("Need to select one or more customers!", dialogs);
             Assert.Equal(new[] { "search Received Range 2 dates, clients Include, zones None" }, m_oData.Writes);
         }
