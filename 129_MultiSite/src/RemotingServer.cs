@@ -157,7 +157,10 @@ namespace MultiSite {
             //Relay message to other clients
             if (e.RelayTargets != null && e.RelayTargets.Length > 0) {
                 if(e.RelayTargets == "*") {
-                    SendMessageToAllClients(e.MessageType, e.ByteArray);
+                    if (e.ByteArray != null)
+                        SendMessageToAllClients(e.MessageType, e.ByteArray);
+                    else
+                        SendMessageToAllClients(e.MessageType, e.Value);
 
                 } else {
                     SendMessageToClients(new List<string>(e.RelayTargets.Split(';')), e);

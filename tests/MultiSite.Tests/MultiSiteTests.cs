@@ -58,6 +58,10 @@ namespace MultiSite.Tests
             Assert.True(gotAtClient.WaitOne(5000));
             Assert.Equal(CommArgs.MessageTypeEnum.EventData, atClient[1].MessageType);
             Assert.Equal(new byte[] { 1, 2, 3 }, atClient[1].ByteArray);
+            // And a text to every client keeps its text (it was relayed through the bytes, and arrived empty).
+            Assert.True(client.SendMessageToClients("*", CommArgs.MessageTypeEnum.PlainText, "to all"));
+            Assert.True(gotAtClient.WaitOne(5000));
+            Assert.Equal("to all", atClient[2].Value);
 
             // Closes the server's channel, so that the client's finalizer fails fast at exit.
             System.Runtime.Remoting.Channels.ChannelServices.UnregisterChannel(System.Runtime.Remoting.Channels.ChannelServices.GetChannel("tcp"));
