@@ -62,6 +62,10 @@ namespace MultiSite.Tests
             Assert.True(client.SendMessageToClients("*", CommArgs.MessageTypeEnum.PlainText, "to all"));
             Assert.True(gotAtClient.WaitOne(5000));
             Assert.Equal("to all", atClient[2].Value);
+            // Named sites (';' between them) get it from its sender; a site not registered is skipped.
+            Assert.True(client.SendMessageToClients(new List<string> { "site2", "site1" }, CommArgs.MessageTypeEnum.Event, "to site1"));
+            Assert.True(gotAtClient.WaitOne(5000));
+            Assert.Equal(new[] { "site1", "to site1" }, new[] { atClient[3].SenderID, atClient[3].Value });
 
             // Closes the server's channel, so that the client's finalizer fails fast at exit.
             System.Runtime.Remoting.Channels.ChannelServices.UnregisterChannel(System.Runtime.Remoting.Channels.ChannelServices.GetChannel("tcp"));
