@@ -285,7 +285,10 @@ namespace ZALDETIA.HelperClasses
                         moved = true;
                     }
                     oTask.StartDay = (oTask.StartDate.Date - oQuote.StartDate.Date).Days;
-                    oTask.UnavailableDays = CountUnavailableDays(oTask.StartDate.Date, oTask.Length, unavailable);
+                    int unavailableDays = CountUnavailableDays(oTask.StartDate.Date, oTask.Length, unavailable);
+                    // A changed end moves the tasks that follow, wherever they stand in the list.
+                    moved |= unavailableDays != oTask.UnavailableDays;
+                    oTask.UnavailableDays = unavailableDays;
                 }
             }
             foreach (QuoteTask oTask in oQuote.Tasks)
