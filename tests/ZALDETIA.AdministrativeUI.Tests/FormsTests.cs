@@ -156,6 +156,26 @@ namespace ZALDETIA.AdministrativeUI.Tests
         }
 
         [Fact]
+        public void ATranslationEditedBackToItsLoadedTextIsNotSaved()
+        {
+            Server server = new Server();
+            using (FormEditTranslations form = new FormEditTranslations(null, App("<a TranslatorCulture=\"fr-FR\" />", server)))
+            {
+                form.Show();
+                DataGridView grid = Find<DataGridView>(form, "dgvTranslation");
+                foreach (string text in new[] { "Porte", "" })
+                {
+                    grid.CurrentCell = grid["DisplayName", 0];
+                    grid.BeginEdit(true);
+                    grid.EditingControl.Text = text;
+                    grid.EndEdit();
+                }
+                Find<Button>(form, "btnSave").PerformClick();
+            }
+            Assert.Empty(server.SavedTranslations.Rows);
+        }
+
+        [Fact]
         public void ExportedTranslationsAreWrittenToAFileAndImportedBackForEachLocale()
         {
             Server server = new Server();
@@ -239,6 +259,46 @@ namespace ZALDETIA.AdministrativeUI.Tests
                 Assert.Equal("The form contains rows with duplicate data. Please correct before saving.", message);
             }
             Assert.Null(server.SavedAssociations);
+        }
+
+        [Fact]
+        public void ABlankRowIsSkippedAndARowWithOneEmptyCellIsRefused()
+        {
+            Guid north = Guid.NewGuid(), south = Guid.NewGuid(), weekdays = Guid.NewGuid(), weekends = Guid.NewGuid(), client = Guid.NewGuid(), shipTo = Guid.NewGuid();
+            Server server = CalendarServer(north, south, weekdays, weekends, client, shipTo);
+            using (FormShippingCalendarGridAssociation form = new FormShippingCalendarGridAssociation(null, server, client, shipTo))
+            {
+                form.Show();
+                DataGridView grid = Find<DataGridView>(form, "dgvAssignments");
+                grid.Rows.Insert(0, 1);
+                int half = grid.Rows.Add("South", null);
+                Button submit = Find<Button>(form, "btnSubmit");
+
+                Assert.Equal("The form contains empty values. Please correct before saving.", MessageBoxCloser.Run(() => submit.PerformClick()));
+                Assert.Null(server.SavedAssociations);
+
+                grid[1, half].Value = "Weekends";
+                submit.PerformClick();
+            }
+            XElement[] records = XElement.Parse(server.SavedAssociations).Elements("Record").ToArray();
+            Assert.Equal(new[] { north.ToString() + weekdays, south.ToString() + weekends },
+                records.Select(r => (string)r.Attribute("ShippingBranchID") + (string)r.Attribute("ShippingCalendarID")));
+        }
+
+        [Fact]
+        public void RemovingEveryCalendarOfTheAddressSavesARecordNamingOnlyTheClient()
+        {
+            Guid client = Guid.NewGuid(), shipTo = Guid.NewGuid();
+            Server server = CalendarServer(Guid.NewGuid(), Guid.NewGuid(), Guid.NewGuid(), Guid.NewGuid(), client, shipTo);
+            using (FormShippingCalendarGridAssociation form = new FormShippingCalendarGridAssociation(null, server, client, shipTo))
+            {
+                form.Show();
+                Find<DataGridView>(form, "dgvAssignments").CurrentCell = Find<DataGridView>(form, "dgvAssignments")[0, 0];
+                Find<ToolStrip>(form, "tsAddDeleteRows").Items["tsbDeleteRow"].PerformClick();
+                Find<Button>(form, "btnSubmit").PerformClick();
+            }
+            XElement record = XElement.Parse(server.SavedAssociations).Elements("Record").Single();
+            Assert.Equal(new[] { "ClientID=\"" + client + "\"" }, record.Attributes().Select(a => a.ToString()));
         }
     }
 }
