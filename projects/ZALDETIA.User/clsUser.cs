@@ -66,8 +66,8 @@ namespace ZALDETIA.User
         }
 
         /// <summary>
-        /// True when the security XML holds the named setting with a non-zero value; a setting
-        /// that is absent, "0", or has no readable value is not granted.
+        /// True when the security XML holds the named setting with a non-zero value (its value
+        /// attribute, else its first); a setting that is absent, "0", or has no readable value is not granted.
         /// </summary>
         public bool ValidateSecurity(string securitySetting)
         {
@@ -84,7 +84,7 @@ namespace ZALDETIA.User
                 {
                     try
                     {
-                        return Convert.ToBoolean(Convert.ToInt16(childNode.Attributes[0].Value));
+                        return Convert.ToBoolean(Convert.ToInt16((childNode.Attributes["value"] ?? childNode.Attributes[0]).Value));
                     }
                     catch
                     {

@@ -26,5 +26,17 @@ namespace ZALDETIA.User.Tests
             Assert.Equal("ShowCost1", values[0]["Name"].InnerText + values[0]["Value"].InnerText);
             Assert.Equal("RegionEast", values[1]["Name"].InnerText + values[1]["Value"].InnerText);
         }
+
+        /// <summary>
+        /// A right held only for one dealer vendor (155 checks two-step per line's vendor) is no
+        /// grant for another: its VendorID was read as its value, so vendor 7's refusal granted vendor 8.
+        /// </summary>
+        [Fact]
+        public void ARightRefusedForOneVendorIsNotGrantedForAnother()
+        {
+            clsUser user = new clsUser { SecurityXML = "<ZALDETIASecurity><TwoStep VendorID=\"7\" value=\"0\" /></ZALDETIASecurity>" };
+
+            Assert.False(user.ValidateSecurity("TwoStep", 8));
+        }
     }
 }
