@@ -77,6 +77,21 @@ namespace ZALDETIA.AdministrativeUI.Tests
         }
 
         [Fact]
+        public void TheShippingAndHandlingTaxDefaultsAreShownAndSavedAsTheTaxesTheyName()
+        {
+            ClientTaxCode code = new ClientTaxCode { Name = "Metro", ShippingTaxableDefault = TaxCalculationTypes.Tax1 };
+            using (FormEditClientTaxCode form = new FormEditClientTaxCode(null, code, App("", null)))
+            {
+                form.Show();
+                Assert.Equal("Use Tax1 Only", Find<ComboBox>(form, "cboShippingTaxDefault").Text);
+
+                Find<ComboBox>(form, "cboHandlingTaxDefault").SelectedItem = "Use Tax2 Only";
+                Find<Button>(form, "butSave").PerformClick();
+            }
+            Assert.Equal(new[] { TaxCalculationTypes.Tax1, TaxCalculationTypes.Tax2 }, new[] { code.ShippingTaxableDefault, code.HandlingTaxableDefault });
+        }
+
+        [Fact]
         public void ATaxCodeWithoutANameIsRefused()
         {
             using (FormEditClientTaxCode form = new FormEditClientTaxCode(null, null, App("", null)))
