@@ -4,7 +4,8 @@ namespace ZALDETIA.PartsConfigurator.Data
     public enum DataProviderType
     {
         Jet,
-        SqlServerByParadigm,
+        /// <summary>Jet's other name: DataAccessCommon opens it over OLE DB and asks it in Jet's SQL (Now(), true/false).</summary>
+        SqlServerByParadigm = Jet,
         DatabaseOleDB,
     }
 }

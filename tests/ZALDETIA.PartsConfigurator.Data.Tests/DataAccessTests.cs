@@ -20,6 +20,20 @@ namespace ZALDETIA.PartsConfigurator.Data.Tests
         }
 
         [Fact]
+        public void ALocalPartsDatabaseIsSearchedInJetSql()
+        {
+            // LocalDataAccess marks its parts databases Jet; the search clause asks them in Jet's SQL.
+            PartsDatabaseInfo local = new PartsDatabaseInfo { DataProviderType = DataProviderType.Jet };
+
+            string where = DataAccessCommon.GetBasePartSearchWhereClause(true, 0, false, string.Empty, "3,4", local).ToString();
+
+            Assert.Contains("Parts.PartStatus = false", where);
+            Assert.Contains("(Parts.ObsoleteDate > Now() OR Parts.ObsoleteDate IS NULL)", where);
+            Assert.Contains("Parts.AvailableForPartsOnlyDealer = true", where);
+            Assert.Contains("Parts.BrandID IN (3,4)", where);
+        }
+
+        [Fact]
         public void OnHandQuantityIsFalseWhenTheInventoryDatabaseCannotBeReached()
         {
             Part part = new Part(0) { PartNumber = "P-1", OnHandQuantity = 7 };
