@@ -46,5 +46,38 @@ namespace ZALDETIA.StockUnitDataAccess.Tests
             Assert.Empty(oData.GetStockUnitDescriptions(oOptions));
             Assert.Same(oOverride, oOptions.ClientInfo);
         }
+
+        [Fact]
+        public void AStockUnitRowFillsTheUnitFromItsColumns()
+        {
+            var table = new System.Data.DataTable();
+            foreach (string name in new[] { "ID", "StockUnitLevel", "ConfiguratorType", "BrandID", "UnitConfigHashCodeCheckDigit", "Version" })
+                table.Columns.Add(name, typeof(int));
+            foreach (string name in new[] { "SKUNumber", "Token", "OriginalDescription", "OverrideDescription", "UnitConfigHashCode", "Notes", "ReferenceDrawing", "IntegrationID" })
+                table.Columns.Add(name, typeof(string));
+            table.Columns.Add("MigrationID", typeof(Guid));
+            table.Columns.Add("ClientID", typeof(Guid));
+            table.Columns.Add("UnitConfigurationComp", typeof(byte[]));
+            foreach (string name in new[] { "LastModified", "EffectiveFrom", "EffectiveTo" })
+                table.Columns.Add(name, typeof(DateTime));
+            table.Columns.Add("StockUnitStatus", typeof(byte));
+            var client = Guid.NewGuid();
+            table.Rows.Add(12, 2, 4, 7, 9, 3, "SKU-12", null, "Oak door", null, "H", null, null, "INT-12",
+                Guid.Empty, client, null, new DateTime(2026, 1, 2), new DateTime(2026, 2, 1), null, (byte)0);
+
+            var unit = new StockUnit();
+            using (var reader = table.CreateDataReader())
+            {
+                reader.Read();
+                SKURemoteDataAccessSQL.FillStockUnitFromDataReader(unit, reader);
+            }
+
+            Assert.Equal(new[] { 12, 2, 4, 7, 9, 3 }, new[] { unit.SKUID, unit.StockUnitLevel, unit.ConfiguratorType, unit.BrandID, unit.UnitConfigHashCodeCheckDigit, unit.Version });
+            Assert.Equal(new[] { "SKU-12", "Oak door", null, "H", "INT-12" }, new[] { unit.SKUNumber, unit.OriginalDescription, unit.OverrideDescription, unit.UnitConfigHashCode, unit.IntegrationID });
+            Assert.Equal(client, unit.ClientID);
+            Assert.Equal(new DateTime(2026, 2, 1), unit.EffectiveFrom);
+            Assert.Equal(DateTime.MinValue, unit.EffectiveTo);
+            Assert.Equal(StockUnitStatuses.InActive, unit.Status);
+        }
     }
 }
