@@ -6,6 +6,7 @@ namespace ZALDETIA.PartsConfigurator.Data
         Jet,
         /// <summary>Jet's other name: DataAccessCommon opens it over OLE DB and asks it in Jet's SQL (Now(), true/false).</summary>
         SqlServerByParadigm = Jet,
-        DatabaseOleDB,
+        /// <summary>Jet's other name where DataAccessCommon binds a client ID as text, as LocalDataAccess binds its own.</summary>
+        DatabaseOleDB = Jet,
     }
 }

@@ -37,6 +37,19 @@ namespace ZALDETIA.PartsConfigurator.Data.Tests
         }
 
         [Fact]
+        public void ALocalPartsDatabaseTakesAClientIDAsText()
+        {
+            // As LocalDataAccess binds its client IDs (PartsToClients), the client groups' query does.
+            Guid client = Guid.NewGuid();
+            using (var command = new System.Data.SqlClient.SqlCommand())
+            {
+                DataAccessCommon.AddParameterGuid(command, "@ClientID", client, DataProviderType.Jet);
+                Assert.Equal(DbType.StringFixedLength, command.Parameters[0].DbType);
+                Assert.Equal(client.ToString(), command.Parameters[0].Value);
+            }
+        }
+
+        [Fact]
         public void AllowedBrandsAreTheSecurityBrandsTheCustomListAlsoAllows()
         {
             const string security = "<User><Configurators><Configurator Name=\"ParadigmPlusParts\"><Brands><Brand>3</Brand><Brand>4</Brand><Brand>5</Brand></Brands></Configurator></Configurators></User>";
