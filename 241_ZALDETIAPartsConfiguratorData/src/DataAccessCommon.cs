@@ -83,7 +83,7 @@ namespace ZALDETIA.PartsConfigurator.Data
                             // Brands linked to the client's part client groups are hidden: a type
                             // 3 node survives only if its ID is the TreeID of a brand outside the
                             // exclusion list.
-                            query += "AND (Tree.Type <> 3 OR (Tree.Type = 3 AND ID IN " +
+                            query += " AND (Tree.Type <> 3 OR (Tree.Type = 3 AND ID IN " +
                                                     "(SELECT TreeID FROM Brands WHERE ID NOT IN (" + string.Join(",", dbInfo.BrandExclusionsForClientGrouping) + "))))";
                         }
                     }
