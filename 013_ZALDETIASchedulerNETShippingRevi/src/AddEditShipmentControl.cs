@@ -1344,28 +1344,20 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         private void lvWorkOrderGroups_ColumnClick(object sender, System.Windows.Forms.ColumnClickEventArgs e)
         {
             Type oType;
-            int removedColumns = 0;
-            if (!m_oConfig.ReturnedGoods)
+            int designerColumn = e.Column;
+            if (m_oConfig.DealerSystem && designerColumn >= WINDOW_COUNT_COL)
             {
-                removedColumns++;
+                designerColumn++;
             }
-            if (m_oConfig.DealerSystem)
+            if (!m_oConfig.ReturnedGoods && designerColumn >= RETURN_COL)
             {
-                removedColumns++;
+                designerColumn++;
             }
             // m_oTypes is indexed by designer column position, but e.Column is the displayed
-            // position after Window Count and Return may have been removed. From Window Count on,
-            // the displayed index is shifted by the number of removed columns. Example:
-            // DealerSystem with ReturnedGoods on removes one column, so clicking displayed column
-            // 6 (Drop Status) reads m_oTypes[7].
-            if (removedColumns == 0 || e.Column < WINDOW_COUNT_COL)
-            {
-                oType = m_oTypes[e.Column];
-            }
-            else
-            {
-                oType = m_oTypes[e.Column + removedColumns];
-            }
+            // position after Window Count and Return may have been removed: each removed column
+            // at or before the clicked one shifts it by one. Example: with only Return removed,
+            // displayed column 6 is still Window Count and displayed column 9 reads m_oTypes[10].
+            oType = m_oTypes[designerColumn];
 
             // A new column starts ascending; clicking the same column again flips the direction.
             if (e.Column != m_iColumn)
