@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Xml;
 using TormeVex;
 using TormeVex.Scheduling;
@@ -77,6 +78,26 @@ namespace ZALDETIA.SchedulerNET.ReportDataProvider.Tests
             Assert.Equal(GeneralMath.FormatCurrencyValue(150), customers[0].SelectSingleNode("TotalDue").InnerText);
             Assert.Equal(1, customers[0].SelectNodes("Orders/Order").Count);
             Assert.Equal("(555)123-4567", customers[1].SelectSingleNode("Phone").InnerText);
+        }
+
+        [Fact]
+        public void AShippingReportCustomerListsItsOrdersByShipDateThenSalesOrderAndTakesItsAddressFromTheEarliest()
+        {
+            WorkOrder late = Order("A", "1", 2, 0, 100), second = Order("A", "2", 2, 0, 100), first = Order("A", "3", 2, 0, 100);
+            late.ShipDate = new DateTime(2024, 5, 9);
+            second.ShipDate = first.ShipDate = new DateTime(2024, 5, 2);
+            late.SalesOrderNumber = "10";
+            second.SalesOrderNumber = "20";
+            first.SalesOrderNumber = "15";
+            late.ShippingCity = "Late";
+            first.ShippingCity = "Early";
+            WorkOrderList orders = new WorkOrderList { late, second, first };
+
+            XmlDocument xml = Write((provider, file) => provider.GenerateShippingReportXml(file, ref orders, "2024-05-31"));
+
+            XmlNode customer = xml.SelectSingleNode("/ShippingReport/Customers/Customer");
+            Assert.Equal(new[] { "3", "2", "1" }, customer.SelectNodes("Orders/Order/WorkOrderNumber").Cast<XmlNode>().Select(n => n.InnerText));
+            Assert.Equal("Early", customer.SelectSingleNode("City").InnerText);
         }
 
         [Fact]
