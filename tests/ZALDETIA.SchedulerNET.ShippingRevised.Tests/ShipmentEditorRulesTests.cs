@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Data;
 using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
@@ -13,7 +14,7 @@ using Xunit;
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
 {
-    public class ShipmentEditorSortTests
+    public class ShipmentEditorRulesTests
     {
         /// <summary>The lists the shipment editor fills, empty, in place of the scheduler database.</summary>
         private class EditorData : BaseDataAccess
@@ -33,6 +34,16 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
                 return new NameGUIDList();
             }
 
+            public override DataTable GetPackagingTypes()
+            {
+                DataTable types = new DataTable();
+                types.Columns.Add("PackagingID", typeof(int));
+                types.Columns.Add("Name");
+                types.Columns.Add("Weight", typeof(double));
+                types.Rows.Add(4, "Crate", 8d);
+                return types;
+            }
+
             public override System.Data.SqlClient.SqlConnection GetFENMEROConn()
             {
                 return new System.Data.SqlClient.SqlConnection();
@@ -40,13 +51,13 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
         }
 
         /// <summary>A scheduler configuration read from an encrypted file with no settings of its own.</summary>
-        private static SchedulerConfiguration Configuration()
+        private static SchedulerConfiguration Configuration(string Settings = "")
         {
             string folder = Path.Combine(Path.GetTempPath(), "scheduler-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(folder);
             try
             {
-                new Encryption().Encrypt("<scheduler><config /></scheduler>", Path.Combine(folder, "scheduler.config.enc"));
+                new Encryption().Encrypt("<scheduler><config " + Settings + " /></scheduler>", Path.Combine(folder, "scheduler.config.enc"));
                 return new SchedulerConfiguration(folder, "");
             }
             finally
@@ -73,6 +84,37 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
                 typeof(ListView).GetMethod("OnColumnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(groups, new object[] { new ColumnClickEventArgs(6) });
 
                 Assert.Equal(new[] { "9", "10" }, groups.Items.Cast<ListViewItem>().Select(i => i.SubItems[6].Text));
+            }
+        }
+
+        /// <summary>
+        /// A new packaging type on a group takes the old packaging's weight out of each work order's total and puts the new one's
+        /// in (per unit, times the quantity), and the details tab flags the load once it passes the trailer's capacity.
+        /// </summary>
+        [Fact]
+        public void ANewPackagingTypeReweighsTheOrdersAndTheLoadPastTheTrailersCapacityIsFlagged()
+        {
+            Shipment shipment = new Shipment { TrailerCapacity = 100 };
+            WorkOrderGroup group = new WorkOrderGroup { ID = 1, WorkOrderGroupNumber = "5001", Quantity = 3 };
+            group.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "5001", TotalWeight = 50, PackagingWeight = 5, Quantity = 2 });
+            group.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "5002", TotalWeight = 45, Quantity = 1 });
+            shipment.WorkOrderGroups.Add(group);
+            clsApplicationObject application = new clsApplicationObject { User = new clsUser { UserName = "planner", SecurityXML = "<ZALDETIASecurity><MPShpPackagingType Value=\"1\" /></ZALDETIASecurity>" } };
+            using (FormAddEditShipment form = new FormAddEditShipment(application, new EditorData(), Configuration("ShipmentOverCapacity=\"true\""), shipment, true))
+            {
+                form.Show();
+                TextBox weight = (TextBox)form.Controls.Find("txtWOWeight", true)[0];
+                ErrorProvider overload = (ErrorProvider)typeof(ShipmentDetails).GetField("errorProvider1", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form.Controls.Find("shipmentDetails1", true)[0]);
+                Assert.Equal("95", weight.Text);
+                Assert.Equal("", overload.GetError(weight));
+
+                ListView groups = (ListView)form.Controls.Find("lvWorkOrderGroups", true)[0];
+                groups.Items[0].Selected = true;
+                MessageBoxCloser.Answer(() => groups.ContextMenuStrip.Items["miPackagingType"].PerformClick(), dialog => DialogResult.OK);
+
+                Assert.Equal(new[] { 56d, 53d }, group.WorkOrders.Select(o => o.TotalWeight));
+                Assert.Equal("109", weight.Text);
+                Assert.Equal("Overload Capacity !", overload.GetError(weight));
             }
         }
     }
