@@ -19,6 +19,13 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
         /// <summary>The lists the shipment editor fills, empty, in place of the scheduler database.</summary>
         private class EditorData : BaseDataAccess
         {
+            public System.Collections.Generic.List<string> Loads = new System.Collections.Generic.List<string>();
+
+            public override void UpdateWOLoadStatus(WorkOrder WorkOrder, ref bool IsLoaded)
+            {
+                Loads.Add(WorkOrder.WorkOrderNumber + " " + IsLoaded);
+            }
+
             public override ShippingZoneList GetShippingZones()
             {
                 return new ShippingZoneList();
@@ -116,6 +123,39 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
                 Assert.Equal("109", weight.Text);
                 Assert.Equal("Overload Capacity !", overload.GetError(weight));
             }
+        }
+
+        /// <summary>
+        /// A window group's quantity loaded adds each entry to what is loaded, and an entry marks the first unloaded work order
+        /// of just that quantity; once the whole quantity is loaded, every order is marked.
+        /// </summary>
+        [Fact]
+        public void AWindowGroupIsLoadedInStepsOneWorkOrderOfTheEnteredQuantityAtATime()
+        {
+            Shipment shipment = new Shipment();
+            WorkOrderGroup group = new WorkOrderGroup { ID = 1, WorkOrderGroupNumber = "5001", Quantity = 4, ConfiguratorTypes = ConfiguratorTypes.Window };
+            group.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "A", WorkOrderQty = 2 });
+            group.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "B", WorkOrderQty = 2 });
+            shipment.WorkOrderGroups.Add(group);
+            EditorData data = new EditorData();
+            clsApplicationObject application = new clsApplicationObject { User = new clsUser { UserName = "planner", SecurityXML = "<ZALDETIASecurity><MPShpLoadQty Value=\"1\" /></ZALDETIASecurity>" } };
+            using (FormAddEditShipment form = new FormAddEditShipment(application, data, Configuration(), shipment, true))
+            {
+                form.Show();
+                ListView groups = (ListView)form.Controls.Find("lvWorkOrderGroups", true)[0];
+                foreach (int entered in new[] { 2, 2 })
+                {
+                    groups.Items[0].Selected = true;
+                    MessageBoxCloser.Answer(() => groups.ContextMenuStrip.Items["miQtyLoaded"].PerformClick(), dialog =>
+                    {
+                        ((NumericUpDown)dialog.Controls.Find("nudQuantity", true)[0]).Value = entered;
+                        return DialogResult.OK;
+                    });
+                }
+            }
+
+            Assert.Equal(4, group.QuantityLoaded);
+            Assert.Equal(new[] { "A True", "A True", "B True" }, data.Loads);
         }
     }
 }
