@@ -438,9 +438,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 txtTrailerPlateNum.Text = m_oTruck.PlateNumber;
                 txtTrailerSize.Text = m_oTruck.Size;
                 txtType.Text = m_oTruck.Type;
-                // The ".##" format drops a zero integer part and trailing zeros, so 0 shows as an
-                // empty string and 2.5 as 2.5.
-                txtCapacity.Text = m_oTruck.Capacity.ToString(".##");
+                // The capacity keeps its zero integer part ("0.##"), so 0 shows as 0, which
+                // ValidateInput parses; the ".##" area capacity shows 0 as an empty string.
+                txtCapacity.Text = m_oTruck.Capacity.ToString("0.##");
                 txtAreaCapacity.Text = m_oTruck.AreaCapacity.ToString(".##");
                 txtBranch.Text = m_oTruck.BranchName;
             }
@@ -462,9 +462,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     if(Dirty != null)
                         Dirty();
                 }
-                // A zero capacity formats as an empty string here, which ValidateInput later
-                // rejects as unparsable.
-                txtCapacity.Text = m_oShipment.TrailerCapacity.ToString(".##");
+                // A zero capacity shows as 0 (".##" gave an empty string, which ValidateInput
+                // rejected as unparsable).
+                txtCapacity.Text = m_oShipment.TrailerCapacity.ToString("0.##");
                 txtBranch.Text = "N/A";
             }
         }

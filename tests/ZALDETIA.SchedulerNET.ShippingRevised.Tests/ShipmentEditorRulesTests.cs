@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Collections.Generic;
 using System.Data;
 using System.Linq;
 using System.Reflection;
@@ -19,7 +20,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
         /// <summary>The lists the shipment editor fills, empty, in place of the scheduler database.</summary>
         private class EditorData : BaseDataAccess
         {
-            public System.Collections.Generic.List<string> Loads = new System.Collections.Generic.List<string>();
+            public List<string> Loads = new List<string>();
 
             public override void UpdateWOLoadStatus(WorkOrder WorkOrder, ref bool IsLoaded)
             {
@@ -39,6 +40,16 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
             public override NameGUIDList GetDrivers()
             {
                 return new NameGUIDList();
+            }
+
+            public override bool CheckShipmentName(string Name)
+            {
+                return false;
+            }
+
+            public override void AddSmartShipment(Shipment Shipment, System.Data.SqlClient.SqlConnection Connection)
+            {
+                Loads.Add("save " + Shipment.Name + " trailer " + Shipment.TrailerCapacity);
             }
 
             public override DataTable GetPackagingTypes()
@@ -156,6 +167,27 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
 
             Assert.Equal(4, group.QuantityLoaded);
             Assert.Equal(new[] { "A True", "A True", "B True" }, data.Loads);
+        }
+
+        /// <summary>
+        /// A shipment saved with a typed-in trailer of no capacity (a new shipment's trailer starts at 0) is saved again as it
+        /// stands: its capacity shows as 0 (it showed as nothing, which the trailer tab refused as no number).
+        /// </summary>
+        [Fact]
+        public void AShipmentWithATrailerOfNoCapacityIsSavedAgainAsItStands()
+        {
+            Shipment shipment = new Shipment { ID = 3, Name = "Route 9", TrailerType = "Flatbed", TrailerCapacity = 0 };
+            EditorData data = new EditorData();
+            clsApplicationObject application = new clsApplicationObject { User = new clsUser { UserName = "planner" } };
+            List<string> said;
+            using (FormAddEditShipment form = new FormAddEditShipment(application, data, Configuration(), shipment, true))
+            {
+                form.Show();
+                said = MessageBoxCloser.Answer(() => ((Button)form.Controls.Find("btnSave", true)[0]).PerformClick(), dialog => DialogResult.OK);
+            }
+
+            Assert.Empty(said);
+            Assert.Equal(new[] { "save Route 9 trailer 0" }, data.Loads);
         }
     }
 }
