@@ -1,0 +1,193 @@
+using System;
+using System.IO;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using TormeVex;
+using TormeVex.NameValue;
+using TormeVex.Scheduling;
+using TormeVex.Security;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.User;
+using Xunit;
+
+namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
+{
+    public class ShipmentEditorRulesTests
+    {
+        /// <summary>The lists the shipment editor fills, empty, in place of the scheduler database.</summary>
+        private class EditorData : BaseDataAccess
+        {
+            public List<string> Loads = new List<string>();
+
+            public override void UpdateWOLoadStatus(WorkOrder WorkOrder, ref bool IsLoaded)
+            {
+                Loads.Add(WorkOrder.WorkOrderNumber + " " + IsLoaded);
+            }
+
+            public override ShippingZoneList GetShippingZones()
+            {
+                return new ShippingZoneList();
+            }
+
+            public override ShippingMethodList GetShippingMethods()
+            {
+                return new ShippingMethodList();
+            }
+
+            public override NameGUIDList GetDrivers()
+            {
+                return new NameGUIDList();
+            }
+
+            public override bool CheckShipmentName(string Name)
+            {
+                return false;
+            }
+
+            public override void AddSmartShipment(Shipment Shipment, System.Data.SqlClient.SqlConnection Connection)
+            {
+                Loads.Add("save " + Shipment.Name + " trailer " + Shipment.TrailerCapacity);
+            }
+
+            public override DataTable GetPackagingTypes()
+            {
+                DataTable types = new DataTable();
+                types.Columns.Add("PackagingID", typeof(int));
+                types.Columns.Add("Name");
+                types.Columns.Add("Weight", typeof(double));
+                types.Rows.Add(4, "Crate", 8d);
+                return types;
+            }
+
+            public override System.Data.SqlClient.SqlConnection GetFENMEROConn()
+            {
+                return new System.Data.SqlClient.SqlConnection();
+            }
+        }
+
+        /// <summary>A scheduler configuration read from an encrypted file with no settings of its own.</summary>
+        private static SchedulerConfiguration Configuration(string Settings = "")
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "scheduler-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            try
+            {
+                new Encryption().Encrypt("<scheduler><config " + Settings + " /></scheduler>", Path.Combine(folder, "scheduler.config.enc"));
+                return new SchedulerConfiguration(folder, "");
+            }
+            finally
+            {
+                Directory.Delete(folder, true);
+            }
+        }
+
+        /// <summary>
+        /// The shipment editor's group list sorts a clicked column by that column's type: without the Return column (returned
+        /// goods off), the Window Count column is still the sixth and sorts as a number (it took the type of the column after it).
+        /// </summary>
+        [Fact]
+        public void TheWindowCountColumnSortsByNumberWhenTheReturnColumnIsLeftOut()
+        {
+            Shipment shipment = new Shipment();
+            shipment.WorkOrderGroups.Add(new WorkOrderGroup { ID = 1, WorkOrderGroupNumber = "5001", TotalWindowCount = 10 });
+            shipment.WorkOrderGroups.Add(new WorkOrderGroup { ID = 2, WorkOrderGroupNumber = "5002", TotalWindowCount = 9 });
+            clsApplicationObject application = new clsApplicationObject { User = new clsUser { UserName = "planner" } };
+            using (FormAddEditShipment form = new FormAddEditShipment(application, new EditorData(), Configuration(), shipment, true))
+            {
+                form.Show();
+                ListView groups = (ListView)form.Controls.Find("lvWorkOrderGroups", true)[0];
+                typeof(ListView).GetMethod("OnColumnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(groups, new object[] { new ColumnClickEventArgs(6) });
+
+                Assert.Equal(new[] { "9", "10" }, groups.Items.Cast<ListViewItem>().Select(i => i.SubItems[6].Text));
+            }
+        }
+
+        /// <summary>
+        /// A new packaging type on a group takes the old packaging's weight out of each work order's total and puts the new one's
+        /// in (per unit, times the quantity), and the details tab flags the load once it passes the trailer's capacity.
+        /// </summary>
+        [Fact]
+        public void ANewPackagingTypeReweighsTheOrdersAndTheLoadPastTheTrailersCapacityIsFlagged()
+        {
+            Shipment shipment = new Shipment { TrailerCapacity = 100 };
+            WorkOrderGroup group = new WorkOrderGroup { ID = 1, WorkOrderGroupNumber = "5001", Quantity = 3 };
+            group.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "5001", TotalWeight = 50, PackagingWeight = 5, Quantity = 2 });
+            group.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "5002", TotalWeight = 45, Quantity = 1 });
+            shipment.WorkOrderGroups.Add(group);
+            clsApplicationObject application = new clsApplicationObject { User = new clsUser { UserName = "planner", SecurityXML = "<ZALDETIASecurity><MPShpPackagingType Value=\"1\" /></ZALDETIASecurity>" } };
+            using (FormAddEditShipment form = new FormAddEditShipment(application, new EditorData(), Configuration("ShipmentOverCapacity=\"true\""), shipment, true))
+            {
+                form.Show();
+                TextBox weight = (TextBox)form.Controls.Find("txtWOWeight", true)[0];
+                ErrorProvider overload = (ErrorProvider)typeof(ShipmentDetails).GetField("errorProvider1", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form.Controls.Find("shipmentDetails1", true)[0]);
+                Assert.Equal("95", weight.Text);
+                Assert.Equal("", overload.GetError(weight));
+
+                ListView groups = (ListView)form.Controls.Find("lvWorkOrderGroups", true)[0];
+                groups.Items[0].Selected = true;
+                MessageBoxCloser.Answer(() => groups.ContextMenuStrip.Items["miPackagingType"].PerformClick(), dialog => DialogResult.OK);
+
+                Assert.Equal(new[] { 56d, 53d }, group.WorkOrders.Select(o => o.TotalWeight));
+                Assert.Equal("109", weight.Text);
+                Assert.Equal("Overload Capacity !", overload.GetError(weight));
+            }
+        }
+
+        /// <summary>
+        /// A window group's quantity loaded adds each entry to what is loaded, and an entry marks the first unloaded work order
+        /// of just that quantity; once the whole quantity is loaded, every order is marked.
+        /// </summary>
+        [Fact]
+        public void AWindowGroupIsLoadedInStepsOneWorkOrderOfTheEnteredQuantityAtATime()
+        {
+            Shipment shipment = new Shipment();
+            WorkOrderGroup group = new WorkOrderGroup { ID = 1, WorkOrderGroupNumber = "5001", Quantity = 4, ConfiguratorTypes = ConfiguratorTypes.Window };
+            group.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "A", WorkOrderQty = 2 });
+            group.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "B", WorkOrderQty = 2 });
+            shipment.WorkOrderGroups.Add(group);
+            EditorData data = new EditorData();
+            clsApplicationObject application = new clsApplicationObject { User = new clsUser { UserName = "planner", SecurityXML = "<ZALDETIASecurity><MPShpLoadQty Value=\"1\" /></ZALDETIASecurity>" } };
+            using (FormAddEditShipment form = new FormAddEditShipment(application, data, Configuration(), shipment, true))
+            {
+                form.Show();
+                ListView groups = (ListView)form.Controls.Find("lvWorkOrderGroups", true)[0];
+                foreach (int entered in new[] { 2, 2 })
+                {
+                    groups.Items[0].Selected = true;
+                    MessageBoxCloser.Answer(() => groups.ContextMenuStrip.Items["miQtyLoaded"].PerformClick(), dialog =>
+                    {
+                        ((NumericUpDown)dialog.Controls.Find("nudQuantity", true)[0]).Value = entered;
+                        return DialogResult.OK;
+                    });
+                }
+            }
+
+            Assert.Equal(4, group.QuantityLoaded);
+            Assert.Equal(new[] { "A True", "A True", "B True" }, data.Loads);
+        }
+
+        /// <summary>
+        /// A shipment saved with a typed-in trailer of no capacity (a new shipment's trailer starts at 0) is saved again as it
+        /// stands: its capacity shows as 0 (it showed as nothing, which the trailer tab refused as no number).
+        /// </summary>
+        [Fact]
+        public void AShipmentWithATrailerOfNoCapacityIsSavedAgainAsItStands()
+        {
+            Shipment shipment = new Shipment { ID = 3, Name = "Route 9", TrailerType = "Flatbed", TrailerCapacity = 0 };
+            EditorData data = new EditorData();
+            clsApplicationObject application = new clsApplicationObject { User = new clsUser { UserName = "planner" } };
+            List<string> said;
+            using (FormAddEditShipment form = new FormAddEditShipment(application, data, Configuration(), shipment, true))
+            {
+                form.Show();
+                said = MessageBoxCloser.Answer(() => ((Button)form.Controls.Find("btnSave", true)[0]).PerformClick(), dialog => DialogResult.OK);
+            }
+
+            Assert.Empty(said);
+            Assert.Equal(new[] { "save Route 9 trailer 0" }, data.Loads);
+        }
+    }
+}
