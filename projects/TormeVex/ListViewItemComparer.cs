@@ -47,7 +47,7 @@ namespace TormeVex
                 bool pa = DateTime.TryParse(a, out da), pb = DateTime.TryParse(b, out db);
                 return pa && pb ? da.CompareTo(db) : pa.CompareTo(pb);
             }
-            if (m_oType != typeof(string) && m_oType.IsPrimitive)
+            if (m_oType == typeof(decimal) || m_oType != typeof(string) && m_oType.IsPrimitive)
             {
                 double na, nb;
                 bool pa = double.TryParse(a, NumberStyles.Any, CultureInfo.CurrentCulture, out na);
