@@ -2677,16 +2677,14 @@ namespace CydeTro
                             {
                                 if (method.ShippingMethodID == (Guid)ShipAddress[0]["DefaultShippingMethodID"])
                                 {
-                                    // The quote fields are lower-cased but the database values are
-                                    // not, so this only matches values that are stored in lower
-                                    // case.
-                                    if (oQuote.quoteShippingInfo.Name.ToLower() == ShipAddress[0]["Name"].ToString() &&
-                                        oQuote.quoteShippingInfo.Address1.ToLower() == ShipAddress[0]["Address1"].ToString() &&
-                                        oQuote.quoteShippingInfo.Address2.ToLower() == ShipAddress[0]["Address2"].ToString() &&
-                                        oQuote.quoteShippingInfo.Address3.ToLower() == ShipAddress[0]["Address3"].ToString() &&
-                                        oQuote.quoteShippingInfo.City.ToLower() == ShipAddress[0]["City"].ToString() &&
-                                        oQuote.quoteShippingInfo.State.ToLower() == ShipAddress[0]["State"].ToString() &&
-                                        oQuote.quoteShippingInfo.PostalCode.ToLower() == ShipAddress[0]["Zip"].ToString())
+                                    // Both sides are lower-cased, so the address matches whatever its case.
+                                    if (oQuote.quoteShippingInfo.Name.ToLower() == ShipAddress[0]["Name"].ToString().ToLower() &&
+                                        oQuote.quoteShippingInfo.Address1.ToLower() == ShipAddress[0]["Address1"].ToString().ToLower() &&
+                                        oQuote.quoteShippingInfo.Address2.ToLower() == ShipAddress[0]["Address2"].ToString().ToLower() &&
+                                        oQuote.quoteShippingInfo.Address3.ToLower() == ShipAddress[0]["Address3"].ToString().ToLower() &&
+                                        oQuote.quoteShippingInfo.City.ToLower() == ShipAddress[0]["City"].ToString().ToLower() &&
+                                        oQuote.quoteShippingInfo.State.ToLower() == ShipAddress[0]["State"].ToString().ToLower() &&
+                                        oQuote.quoteShippingInfo.PostalCode.ToLower() == ShipAddress[0]["Zip"].ToString().ToLower())
                                     {
                                         bDefaultShipping = true;
                                     }

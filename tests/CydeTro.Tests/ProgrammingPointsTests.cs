@@ -1,4 +1,5 @@
 using System;
+using System.Data;
 using System.Data.Common;
 using System.IO;
 using System.Xml;
@@ -8,6 +9,7 @@ using TormeVex.Quotation;
 using TormeVex.Security;
 using WeltaRia.ProgrammingPoints;
 using Xunit;
+using ZALDETIA.IDataAccess;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.LocalDataAccess;
@@ -19,6 +21,32 @@ namespace CydeTro.Tests
     /// CydeTro's programming points as the client loads them (the assembly and class its
     /// configuration names) and starts them, for a dealer user whose client is in the local database.
     /// </summary>
+    /// <summary>The server's answers a manufacturer's order reads: the client's default ship address and its shipping method.</summary>
+    class ServerShipping : clsDataAccess, IDataAccess
+    {
+        public static readonly Guid Method = Guid.NewGuid();
+
+        public ServerShipping(string database, string folder) : base(BrandDatabaseType.SqlLite, database, folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions()) { }
+
+        public new DataSet GetClientShipping(Guid ClientID)
+        {
+            DataTable addresses = new DataTable();
+            foreach (string column in new[] { "Name", "Address1", "Address2", "Address3", "City", "State", "Zip" })
+                addresses.Columns.Add(column);
+            addresses.Columns.Add("DefaultShipAddress", typeof(int));
+            addresses.Columns.Add("DefaultShippingMethodID", typeof(Guid));
+            addresses.Rows.Add("Acme Windows", "12 Main St", "", "", "Springfield", "IL", "62701", 1, Method);
+            DataSet data = new DataSet();
+            data.Tables.Add(addresses);
+            return data;
+        }
+
+        public new ShippingMethodList GetShippingMethods(Guid? ClientShippingID, bool OnlyVisibleToConsumer)
+        {
+            return new ShippingMethodList { new TormeVex.Scheduling.ShippingMethod { ShippingMethodID = Method, Name = "Common Carrier" } };
+        }
+    }
+
     public class ProgrammingPointsTests : IDisposable
     {
         readonly string m_sFolder = Path.Combine(Path.GetTempPath(), "cydetro" + Guid.NewGuid().ToString("N"));
@@ -168,6 +196,39 @@ namespace CydeTro.Tests
             clsQuotation oQuote = Quote();
             Assert.False(m_oPoints.LineItemsOutOfDate(new LineItemsOutOfDateInfo(m_oAppObject, oQuote, LineItemsOutOfDateReason.HierarchyPost2005)));
             Assert.True(m_oPoints.LineItemsOutOfDate(new LineItemsOutOfDateInfo(m_oAppObject, oQuote, LineItemsOutOfDateReason.BasePrice)));
+        }
+            [Fact]
+        public void AnOrderToTheClientsDefaultAddressIsNotMarkedAsShippingElsewhere()
+        {
+            using (DbConnection connection = m_oAppObject.LocalDataAccess.GetDBConnection())
+            using (DbCommand command = connection.CreateCommand())
+            {
+                // The order looks for old parts lines by the installed parts configurator.
+                Guid gParts = Guid.NewGuid();
+                command.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
+                    "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
+                    "INSERT INTO Configurators VALUES ('" + gParts + "', 13, 'Parts', '', '');" +
+                    "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + gParts + "', 1, 2, 'PK1');";
+                command.ExecuteNonQuery();
+            }
+            m_oAppObject.User.Manufacturer = true;
+            m_oAppObject.DataAccess = new ServerShipping(Path.Combine(m_sFolder, "BrabeRen.db3"), m_sFolder + Path.DirectorySeparatorChar);
+            clsQuotation oQuote = Quote("Vivante");
+            oQuote.ClientIntegrationID = "10452";
+            oQuote.QuoteHeader.QuoteHeaderXML = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><RouteCode Value='W12' /></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>";
+            // Typed in again as the client's record holds it.
+            oQuote.quoteShippingInfo = new QuoteShippingInfo { AddressOverride = true, Name = "Acme Windows", Address1 = "12 Main St", Address2 = "", Address3 = "", City = "Springfield", State = "IL", PostalCode = "62701" };
+            m_oPoints.BeforeQuoteOpen(oQuote, m_oAppObject);
+            m_oPoints.AfterQuoteOpen(oQuote, m_oAppObject);
+
+            MessageBoxCloser.Answer(() =>
+            {
+                Assert.True(m_oPoints.BeforeQuoteOrder(new BeforeQuoteOrderParameters(m_oAppObject, oQuote)));
+                m_oPoints.BeforeQuoteSaveEvent(new SaveQuoteInfo(m_oAppObject, oQuote, false));
+            }, dialog => System.Windows.Forms.DialogResult.OK);
+            XmlDocument xHeader = new XmlDocument();
+            xHeader.LoadXml(oQuote.QuoteHeader.QuoteHeaderXML);
+            Assert.Equal("False", xHeader.SelectSingleNode("//Configurable21/@Value").Value);
         }
     }
 }
