@@ -230,5 +230,35 @@ namespace CydeTro.Tests
             xHeader.LoadXml(oQuote.QuoteHeader.QuoteHeaderXML);
             Assert.Equal("False", xHeader.SelectSingleNode("//Configurable21/@Value").Value);
         }
+            [Fact]
+        public void TheSaveRefusesAMixedVivanteQuoteANegativePriceAndAnOrderedQuoteWhoseShipDateChanged()
+        {
+            clsQuotation oMixed = Quote("Vivante Windows and Doors", "Forgent Doors");
+            clsQuotation oNegative = Quote("Vivante");
+            oNegative.LineItemMasters[0].Quantity = 1;
+            oNegative.LineItemMasters[0].LineItems[0].DealerPrice = -5;
+            clsQuotation oOrdered = Quote("Vivante");
+            oOrdered.Status = QuoteStatus.Ordered;
+            oOrdered.ShipDate = new DateTime(2026, 3, 9);
+            oOrdered.QuoteHeader.QuoteHeaderXML = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><RouteCode Value='W12' /></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>";
+            foreach (clsQuotation oQuote in new[] { oMixed, oNegative, oOrdered })
+            {
+                oQuote.QuotationName = "Kitchen";
+                m_oPoints.BeforeQuoteOpen(oQuote, m_oAppObject);
+                m_oPoints.AfterQuoteOpen(oQuote, m_oAppObject);
+            }
+            oOrdered.ShipDate = new DateTime(2026, 3, 16);
+
+            foreach (var refusal in new[] {
+                Tuple.Create(oMixed, "Vivante Windows and Doors must be on their own quote to be ordered."),
+                Tuple.Create(oNegative, "This quote contains lines that have a negative price."),
+                Tuple.Create(oOrdered, "Quote Q-100 cannot be saved because it is already ordered.") })
+            {
+                bool bSaved = true;
+                var seen = MessageBoxCloser.Answer(() => bSaved = m_oPoints.BeforeQuoteSave(new BeforeQuoteSaveParameter(m_oAppObject, refusal.Item1)), dialog => System.Windows.Forms.DialogResult.OK);
+                Assert.False(bSaved);
+                Assert.Contains(refusal.Item2, Assert.Single(seen));
+            }
+        }
     }
 }
