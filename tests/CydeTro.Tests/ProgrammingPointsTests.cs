@@ -2,9 +2,11 @@ using System;
 using System.Data;
 using System.Data.Common;
 using System.IO;
+using System.Windows.Forms;
 using System.Xml;
 using TormeVex;
 using TormeVex.Brands;
+using TormeVex.NameValue;
 using TormeVex.Quotation;
 using TormeVex.Security;
 using WeltaRia.ProgrammingPoints;
@@ -21,12 +23,16 @@ namespace CydeTro.Tests
     /// CydeTro's programming points as the client loads them (the assembly and class its
     /// configuration names) and starts them, for a dealer user whose client is in the local database.
     /// </summary>
-    /// <summary>The server's answers a manufacturer's order reads: the client's default ship address and its shipping method.</summary>
-    class ServerShipping : clsDataAccess, IDataAccess
+    /// <summary>
+    /// The server's answers a manufacturer's quote reads: the client's default ship address and its
+    /// shipping method, and the client's discount code CDR-SPR026 (5% on the whole quote).
+    /// </summary>
+    class ServerData : clsDataAccess, IDataAccess
     {
         public static readonly Guid Method = Guid.NewGuid();
+        static readonly Guid Discount = Guid.NewGuid();
 
-        public ServerShipping(string database, string folder) : base(BrandDatabaseType.SqlLite, database, folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions()) { }
+        public ServerData(string database, string folder) : base(BrandDatabaseType.SqlLite, database, folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions()) { }
 
         public new DataSet GetClientShipping(Guid ClientID)
         {
@@ -44,6 +50,16 @@ namespace CydeTro.Tests
         public new ShippingMethodList GetShippingMethods(Guid? ClientShippingID, bool OnlyVisibleToConsumer)
         {
             return new ShippingMethodList { new TormeVex.Scheduling.ShippingMethod { ShippingMethodID = Method, Name = "Common Carrier" } };
+        }
+
+        public new DiscountInfoList GetDiscountsForClient(Guid ClientID, DateTime EffectiveDate)
+        {
+            return new DiscountInfoList { new DiscountInfo("CDR-SPR026", 0.05f, Discount, DiscountInfo.DiscountSourceEnum.Quote, new DiscountBucketList()) };
+        }
+
+        public new DiscountsList GetAllDiscounts()
+        {
+            return new DiscountsList { new Discounts { DiscountID = Discount, Description = "<Discount><Description>Spring</Description><Type>Quote</Type></Discount>" } };
         }
     }
 
@@ -212,7 +228,7 @@ namespace CydeTro.Tests
                 command.ExecuteNonQuery();
             }
             m_oAppObject.User.Manufacturer = true;
-            m_oAppObject.DataAccess = new ServerShipping(Path.Combine(m_sFolder, "BrabeRen.db3"), m_sFolder + Path.DirectorySeparatorChar);
+            m_oAppObject.DataAccess = new ServerData(Path.Combine(m_sFolder, "BrabeRen.db3"), m_sFolder + Path.DirectorySeparatorChar);
             clsQuotation oQuote = Quote("Vivante");
             oQuote.ClientIntegrationID = "10452";
             oQuote.QuoteHeader.QuoteHeaderXML = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><RouteCode Value='W12' /></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>";
@@ -225,7 +241,7 @@ namespace CydeTro.Tests
             {
                 Assert.True(m_oPoints.BeforeQuoteOrder(new BeforeQuoteOrderParameters(m_oAppObject, oQuote)));
                 m_oPoints.BeforeQuoteSaveEvent(new SaveQuoteInfo(m_oAppObject, oQuote, false));
-            }, dialog => System.Windows.Forms.DialogResult.OK);
+            }, dialog => DialogResult.OK);
             XmlDocument xHeader = new XmlDocument();
             xHeader.LoadXml(oQuote.QuoteHeader.QuoteHeaderXML);
             Assert.Equal("False", xHeader.SelectSingleNode("//Configurable21/@Value").Value);
@@ -255,10 +271,52 @@ namespace CydeTro.Tests
                 Tuple.Create(oOrdered, "Quote Q-100 cannot be saved because it is already ordered.") })
             {
                 bool bSaved = true;
-                var seen = MessageBoxCloser.Answer(() => bSaved = m_oPoints.BeforeQuoteSave(new BeforeQuoteSaveParameter(m_oAppObject, refusal.Item1)), dialog => System.Windows.Forms.DialogResult.OK);
+                var seen = MessageBoxCloser.Answer(() => bSaved = m_oPoints.BeforeQuoteSave(new BeforeQuoteSaveParameter(m_oAppObject, refusal.Item1)), dialog => DialogResult.OK);
                 Assert.False(bSaved);
                 Assert.Contains(refusal.Item2, Assert.Single(seen));
             }
+        }
+            [Fact]
+        public void AManufacturersQuoteDiscountCodeTakesItsPercentOfEachLinesDiscountedListPriceAndFollowsAnEditedLine()
+        {
+            m_oAppObject.User.Manufacturer = true;
+            m_oAppObject.DataAccess = new ServerData(Path.Combine(m_sFolder, "BrabeRen.db3"), m_sFolder + Path.DirectorySeparatorChar);
+            clsQuotation oQuote = Quote("Vivante");
+            oQuote.QuoteHeader.QuoteHeaderXML = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><Configurable41 Value='spr026' /></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>";
+            clsLineItem oLine = oQuote.LineItemMasters[0].LineItems[0];
+            oLine.ListPrice = 1000;
+            oLine.DealerPrice = 800;
+            oLine.Discounts.Add(new clsNameValueVisible("Dealer", "200", true));
+            m_oPoints.BeforeQuoteOpen(oQuote, m_oAppObject);
+
+            // The code's dialog is answered Yes: 5% of the list price less the standard discounts.
+            MessageBoxCloser.Answer(() => m_oPoints.AfterQuoteOpen(oQuote, m_oAppObject), dialog =>
+            {
+                Button yes = FindButton(dialog, "Yes");
+                yes.PerformClick();
+                return DialogResult.OK;
+            });
+            clsNameValueVisible oCode = oLine.Discounts.Find(d => d.Name == "CDR-SPR026");
+            Assert.True(oCode.Custom);
+            Assert.Equal(40, oCode.ValueD);
+            Assert.Equal(760, oLine.DealerPrice);
+
+            // The line edited to a higher list price: the code's amount follows it.
+            oLine.ListPrice = 1200;
+            m_oPoints.AfterEditLineItem(oQuote, oQuote.LineItemMasters[0], m_oAppObject);
+            Assert.Equal(50, oCode.ValueD);
+            Assert.Equal(750, oLine.DealerPrice);
+        }
+
+        static Button FindButton(Control parent, string text)
+        {
+            foreach (Control child in parent.Controls)
+            {
+                Button found = child as Button != null && child.Text == text ? (Button)child : FindButton(child, text);
+                if (found != null)
+                    return found;
+            }
+            return null;
         }
     }
 }
