@@ -221,6 +221,7 @@ namespace CydeTro
                 if(OrderNotes != null)
                 {
                     this.UpdateQuoteHeaderOrderNotes(Param.Quote, OrderNotes, true);
+                    this.QuoteData[Param.Quote.QuotationID].QuoteHeaderData.OrderNotes = null;
                 }
             }
             catch (Exception ex)

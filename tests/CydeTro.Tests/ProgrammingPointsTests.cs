@@ -318,5 +318,41 @@ namespace CydeTro.Tests
             }
             return null;
         }
+            [Fact]
+        public void AnOrderOver100KInTheSpring2017WindowTakes5PercentOnceAndItsOrderNoteIsWrittenOnce()
+        {
+            m_oAppObject.User.Manufacturer = true;
+            m_oAppObject.DataAccess = new ServerData(Path.Combine(m_sFolder, "BrabeRen.db3"), m_sFolder + Path.DirectorySeparatorChar);
+            clsQuotation oQuote = Quote("Vivante");
+            oQuote.QuotationName = "Kitchen";
+            oQuote.Status = QuoteStatus.Ordered;
+            oQuote.FirstOrderDate = new DateTime(2017, 4, 3);
+            oQuote.QuoteHeader.QuoteHeaderXML = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><RouteCode Value='W12' /></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>";
+            oQuote.quoteShippingInfo = new QuoteShippingInfo();
+            oQuote.LineItemMasters[0].UnitConfigLastModified = new DateTime(2017, 3, 30);
+            clsLineItem oLine = oQuote.LineItemMasters[0].LineItems[0];
+            oLine.Quantity = 1;
+            oLine.ManufacturerPrice = 120000;
+            oLine.DealerPrice = 90000;
+            m_oPoints.BeforeQuoteOpen(oQuote, m_oAppObject);
+            m_oPoints.AfterQuoteOpen(oQuote, m_oAppObject);
+
+            // Asked whether to add the discount, the user says Yes; the quote is then saved twice.
+            for (int i = 0; i < 2; i++)
+                MessageBoxCloser.Answer(() =>
+                {
+                    Assert.True(m_oPoints.BeforeQuoteSave(new BeforeQuoteSaveParameter(m_oAppObject, oQuote)));
+                    m_oPoints.BeforeQuoteSaveEvent(new SaveQuoteInfo(m_oAppObject, oQuote, false));
+                    m_oPoints.AfterQuoteSave(oQuote, m_oAppObject);
+                }, dialog => DialogResult.Yes);
+
+            Assert.Equal(4500, oLine.Discounts.Find(d => d.Name == "2017Q2").ValueD);
+            Assert.Equal(85500, oLine.DealerPrice);
+            XmlDocument xHeader = new XmlDocument();
+            xHeader.LoadXml(oQuote.QuoteHeader.QuoteHeaderXML);
+            string sNotes = xHeader.SelectSingleNode("//comment/@Value").Value;
+            Assert.Contains("Added 5% quote discount for orders over $100,000 list.", sNotes);
+            Assert.Equal(sNotes.IndexOf("Added 5%"), sNotes.LastIndexOf("Added 5%"));
+        }
     }
 }
