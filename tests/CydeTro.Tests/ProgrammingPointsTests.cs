@@ -30,6 +30,7 @@ namespace CydeTro.Tests
     class ServerData : clsDataAccess, IDataAccess
     {
         public static readonly Guid Method = Guid.NewGuid();
+        public static readonly Guid Overnight = Guid.NewGuid();
         static readonly Guid Discount = Guid.NewGuid();
 
         public ServerData(string database, string folder) : base(BrandDatabaseType.SqlLite, database, folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions()) { }
@@ -49,7 +50,8 @@ namespace CydeTro.Tests
 
         public new ShippingMethodList GetShippingMethods(Guid? ClientShippingID, bool OnlyVisibleToConsumer)
         {
-            return new ShippingMethodList { new TormeVex.Scheduling.ShippingMethod { ShippingMethodID = Method, Name = "Common Carrier" } };
+            return new ShippingMethodList { new TormeVex.Scheduling.ShippingMethod { ShippingMethodID = Method, Name = "Common Carrier" },
+                new TormeVex.Scheduling.ShippingMethod { ShippingMethodID = Overnight, Name = "Express - Overnight" } };
         }
 
         public new DiscountInfoList GetDiscountsForClient(Guid ClientID, DateTime EffectiveDate)
@@ -353,6 +355,33 @@ namespace CydeTro.Tests
             string sNotes = xHeader.SelectSingleNode("//comment/@Value").Value;
             Assert.Contains("Added 5% quote discount for orders over $100,000 list.", sNotes);
             Assert.Equal(sNotes.IndexOf("Added 5%"), sNotes.LastIndexOf("Added 5%"));
+        }
+            [Fact]
+        public void AnExpressLinesShipToAnswersBecomeTheQuotesShippingAddressAndMethod()
+        {
+            m_oAppObject.User.Manufacturer = true;
+            m_oAppObject.DataAccess = new ServerData(Path.Combine(m_sFolder, "BrabeRen.db3"), m_sFolder + Path.DirectorySeparatorChar);
+            clsQuotation oQuote = Quote("Vivante");
+            oQuote.QuoteHeader.QuoteHeaderXML = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader /></QuoteHeaderData></QuoteHeaderXML>";
+            oQuote.quoteShippingInfo = new QuoteShippingInfo();
+            string sAnswers = "";
+            foreach (var answer in new[] { Tuple.Create("EA6EA820-2069-4E19-BB31-6FC4FF5BF674", "Jane Roe"), Tuple.Create("F10BA54C-7713-42F5-AD92-9E4E48AB91DC", "Roe Builders"),
+                Tuple.Create("DE21074A-83FE-44E6-A3FF-15238D7441EA", "4 Oak Ave"), Tuple.Create("A1DF136F-4DEA-4228-A297-9F1A90276E56", "Madison"),
+                Tuple.Create("11087BD7-50D1-4544-8053-8584FF7E0B25", "Overnight") })
+                sAnswers += "<question><id Value='" + answer.Item1.ToLower() + "' /><visible Value='True' /><currentstringvalue Value='" + answer.Item2 + "' /></question>";
+            clsLineItemMaster oExpress = new clsLineItemMaster { Quantity = 1, UnitConfiguration = "<windowgroup><windowsets><windowset><windows><window><questiongroups><questiongroup><questions>" + sAnswers + "</questions></questiongroup></questiongroups></window></windows></windowset></windowsets></windowgroup>" };
+            oExpress.LineItems.Add(new clsLineItem { ProductCode = "EXP", Series = "Services", Category3 = string.Empty });
+            oQuote.LineItemMasters.Add(oExpress);
+            m_oPoints.BeforeQuoteOpen(oQuote, m_oAppObject);
+            m_oPoints.AfterQuoteOpen(oQuote, m_oAppObject);
+
+            MessageBoxCloser.Answer(() => m_oPoints.BeforeQuoteSaveEvent(new SaveQuoteInfo(m_oAppObject, oQuote, false)), dialog => DialogResult.OK);
+            Assert.Equal("Roe Builders / Jane Roe", oQuote.quoteShippingInfo.Name);
+            Assert.Equal("4 Oak Ave", oQuote.quoteShippingInfo.Address1);
+            Assert.Equal("Madison", oQuote.quoteShippingInfo.City);
+            Assert.True(oQuote.quoteShippingInfo.AddressOverride);
+            Assert.Equal(ServerData.Overnight, oQuote.ShippingMethodID);
+            Assert.Equal(ServerData.Overnight, oExpress.LineItems[0].ShippingMethodID);
         }
     }
 }
