@@ -153,13 +153,21 @@ namespace CydeTro.Tests
         }
 
         [Fact]
-        public void ALineQuantityOver99IsRefusedWithItsMessage()
+        public void ALineQuantityOver99AndAMarketingLineOver10AreRefusedWithTheirMessages()
         {
             clsQuotation oQuote = Quote("Vivante");
             bool bAllowed = true;
             Assert.Equal("Line item quantity can be no larger than 99. Please copy the line for additional quanities.",
                 MessageBoxCloser.Run(() => bAllowed = m_oPoints.BeforeLIQuantityChange(oQuote, oQuote.LineItemMasters[0], m_oAppObject, 100)));
             Assert.False(bAllowed);
+
+            // A marketing line is held to 10.
+            clsQuotation oMarketing = Quote("Marketing Items");
+            bAllowed = true;
+            Assert.Equal("Marketing and Sales Tools lines must have a quantity no greater than 10.",
+                MessageBoxCloser.Run(() => bAllowed = m_oPoints.BeforeLIQuantityChange(oMarketing, oMarketing.LineItemMasters[0], m_oAppObject, 11)));
+            Assert.False(bAllowed);
+            Assert.True(m_oPoints.BeforeLIQuantityChange(oMarketing, oMarketing.LineItemMasters[0], m_oAppObject, 10));
         }
 
         [Fact]
@@ -382,6 +390,40 @@ namespace CydeTro.Tests
             Assert.True(oQuote.quoteShippingInfo.AddressOverride);
             Assert.Equal(ServerData.Overnight, oQuote.ShippingMethodID);
             Assert.Equal(ServerData.Overnight, oExpress.LineItems[0].ShippingMethodID);
+        }
+            [Fact]
+        public void AnOrderIsRefusedForAnAccountNotAuthorizedToOrderALineNotApprovedAndAPricingErrorTheUserDoesNotAccept()
+        {
+            clsQuotation oTwoStep = Quote("Vivante");
+            oTwoStep.ClientIntegrationID = "10452-XY";
+            clsQuotation oNotApproved = Quote("Vivante");
+            oNotApproved.LineItemMasters[0].Quantity = 1;
+            oNotApproved.LineItemMasters[0].LineItems[0].LineItems.Add(new clsLineItem { Series = "Vivante", Category3 = string.Empty, Category4 = "NOT APPROVED" });
+            clsQuotation oPricingError = Quote("Vivante");
+            oPricingError.LineItemMasters[0].Quantity = 1;
+            oPricingError.LineItemMasters[0].LineItems[0].DealerPrice = 150000;
+            foreach (clsQuotation oQuote in new[] { oTwoStep, oNotApproved, oPricingError })
+            {
+                oQuote.ClientIntegrationID = oQuote.ClientIntegrationID ?? "10452";
+                oQuote.LineItemMasters[0].LineItems[0].Category4 = string.Empty;
+                oQuote.QuoteHeader.QuoteHeaderXML = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><RouteCode Value='W12' /></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>";
+                m_oPoints.BeforeQuoteOpen(oQuote, m_oAppObject);
+                m_oPoints.AfterQuoteOpen(oQuote, m_oAppObject);
+            }
+
+            foreach (var refusal in new[] {
+                Tuple.Create(oTwoStep, "The selected account is not authorized to place orders directly with Milenix."),
+                Tuple.Create(oNotApproved, "This quote contains lines that are not approved."),
+                Tuple.Create(oPricingError, "This quote contains at least one line priced over $100,000.") })
+            {
+                bool bOrdered = true;
+                var seen = MessageBoxCloser.Answer(() => bOrdered = m_oPoints.BeforeQuoteOrder(new BeforeQuoteOrderParameters(m_oAppObject, refusal.Item1)), dialog => DialogResult.No);
+                Assert.False(bOrdered);
+                Assert.Contains(refusal.Item2, Assert.Single(seen));
+            }
+            bool bAccepted = false;
+            MessageBoxCloser.Answer(() => bAccepted = m_oPoints.BeforeQuoteOrder(new BeforeQuoteOrderParameters(m_oAppObject, oPricingError)), dialog => DialogResult.Yes);
+            Assert.True(bAccepted);
         }
     }
 }
