@@ -425,5 +425,31 @@ namespace CydeTro.Tests
             MessageBoxCloser.Answer(() => bAccepted = m_oPoints.BeforeQuoteOrder(new BeforeQuoteOrderParameters(m_oAppObject, oPricingError)), dialog => DialogResult.Yes);
             Assert.True(bAccepted);
         }
+            [Fact]
+        public void ATestInstallsLeadTimeTrialQuoteGivesScreensAndHardwareTheirDaysOverTheUnitAndEachLineMasterItsLongest()
+        {
+            clsQuotation oQuote = Quote();
+            oQuote.QuotationName = "LeadTimeTest kitchen";
+            oQuote.QuoteHeader.QuoteHeaderXML = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><RouteCode Value='W12' /></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>";
+            clsLineItem oUnit = new clsLineItem { Series = "Vivante", Category2 = "Unit", Category3 = string.Empty, LeadTime = 20 };
+            clsLineItem oScreen = new clsLineItem { ProductCode = "Screen", Category3 = string.Empty };
+            clsLineItem oHandle = new clsLineItem { ProductCode = "HANDLE", Category3 = string.Empty };
+            oUnit.LineItems.Add(oScreen);
+            oUnit.LineItems.Add(oHandle);
+            oQuote.LineItemMasters[0].LineItems.Add(oUnit);
+            clsLineItem oHardware = new clsLineItem { Series = "Parts", Category2 = "Hardware", Category3 = string.Empty, ProductCode = "HARDWARE" };
+            clsLineItemMaster oParts = new clsLineItemMaster();
+            oParts.LineItems.Add(oHardware);
+            oQuote.LineItemMasters.Add(oParts);
+            m_oPoints.BeforeQuoteOpen(oQuote, m_oAppObject);
+            m_oPoints.AfterQuoteOpen(oQuote, m_oAppObject);
+
+            Assert.True(m_oPoints.BeforeQuoteSave(new BeforeQuoteSaveParameter(m_oAppObject, oQuote)));
+            Assert.Equal(35, oScreen.LeadTime);
+            Assert.Equal(30, oHandle.LeadTime);
+            Assert.Equal(35, oQuote.LineItemMasters[0].LeadTime);
+            Assert.Equal(10, oHardware.LeadTime);
+            Assert.Equal(10, oParts.LeadTime);
+        }
     }
 }
