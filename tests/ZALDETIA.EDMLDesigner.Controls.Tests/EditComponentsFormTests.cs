@@ -83,6 +83,18 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
             form.Close();
         }
 
+        [Fact]
+        public void ALinesLengthIsTheDistanceBetweenItsPointsWhereTheyLieOnEitherSideOfTheAxes()
+        {
+            var line = new StartPointEndPointLineComponent(
+                new TwoDimensionalPoint(new StaticValue("-3", "Double"), new StaticValue("4", "Double")),
+                new TwoDimensionalPoint(new StaticValue("3", "Double"), new StaticValue("-4", "Double"))) { ID = "Line 1" };
+            EditComponentsForm form = Open(true, line, new AComponent[] { line });
+
+            Assert.Equal("10", Find<ComboBox>(form, "cbxLineLength").Text);
+            form.Close();
+        }
+
         private class CheckedForm : EditComponentsForm
         {
             public CheckedForm(AComponent selected) : base(true, selected) { }

@@ -273,10 +273,10 @@ namespace ZALDETIA.EDMLDesigner.Controls.Forms
                   // sets it back to null, so the next load recomputes it.
                   if (lineComponent.LineComponentType == LineComponentTypes.StartPointEndPoint && lineComponent.Length == null)
                   {
-                     // Distance between the start and end points, using the absolute value of each
-                     // coordinate. For example, start (3, 4) and end (0, 0) give sqrt(3² + 4²) =
-                     // 5. Double.Parse throws if a coordinate's value is not numeric text.
-                     double dLength = Math.Sqrt(Math.Pow(Math.Abs(Double.Parse(((StartPointEndPointLineComponent)lineComponent).StartPoint.X.GetValue())) - Math.Abs(Double.Parse(((StartPointEndPointLineComponent)lineComponent).EndPoint.X.GetValue())), 2) + Math.Pow(Math.Abs(Double.Parse(((StartPointEndPointLineComponent)lineComponent).StartPoint.Y.GetValue())) - Math.Abs(Double.Parse(((StartPointEndPointLineComponent)lineComponent).EndPoint.Y.GetValue())), 2));
+                     // Distance between the start and end points. For example, start (3, 4) and end
+                     // (0, 0) give sqrt(3² + 4²) = 5. Double.Parse throws if a coordinate's value is
+                     // not numeric text.
+                     double dLength = Math.Sqrt(Math.Pow(Math.Abs(Double.Parse(((StartPointEndPointLineComponent)lineComponent).StartPoint.X.GetValue()) - Double.Parse(((StartPointEndPointLineComponent)lineComponent).EndPoint.X.GetValue())), 2) + Math.Pow(Math.Abs(Double.Parse(((StartPointEndPointLineComponent)lineComponent).StartPoint.Y.GetValue()) - Double.Parse(((StartPointEndPointLineComponent)lineComponent).EndPoint.Y.GetValue())), 2));
                      
                      // Loading writes the computed length back to the component, so selecting a
                      // row changes it even if the details are never saved.
