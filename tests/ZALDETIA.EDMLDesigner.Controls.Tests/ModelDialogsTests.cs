@@ -64,6 +64,24 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
         }
 
         [Fact]
+        public void AStartPointLengthAndAngleLineTakesItsLengthFromTheSecondClick()
+        {
+            AddComponentForm form = new AddComponentForm();
+            form.NewComponentType = AddComponentControl.NewComponentTypes.StartPointLengthAngleLine;
+            form.Show();
+            ComponentRenderControl renderer = Find<ComponentRenderControl>(form, "oComponentRenderer");
+
+            Click(renderer, new PointF(10, renderer.Height - 20));
+            Click(renderer, new PointF(40, renderer.Height - 60));
+
+            StartPointLengthAngleLineComponent line = Assert.IsType<StartPointLengthAngleLineComponent>(form.NewComponent);
+            Assert.Equal("10", line.StartPoint.X.GetValue());
+            Assert.Equal("50", line.Length.GetValue());
+            Assert.True(Find<Button>(form, "btnAdd").Enabled);
+            form.Dispose();
+        }
+
+        [Fact]
         public void APropertysIDIsEditedOnItsCopyInTheMoleculeView()
         {
             StandardProperty width = new StandardProperty("Width", "Double", "m_Width", new StaticValue("36", "Double"));

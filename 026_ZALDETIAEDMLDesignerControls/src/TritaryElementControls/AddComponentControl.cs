@@ -266,7 +266,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
                             break;
                         case 1:
                             lblStatusMessage.Text = "Specify End Point or Enter Length";
-                            oComponentRenderer.Enabled = false;
+                            tbxManualEntry.Enabled = false;
                             break;
                         case 2:
                             lblStatusMessage.Text = "Specify Angle in Radians.";
