@@ -1711,7 +1711,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
             AEDMLElement oUpdatedElement = oEntryGroupToEDMLBinding[e.UpdatedField.ParentEntryFieldGroup];
             if (oUpdatedElement != null)
             {
-                UpdateEDMLElement(ref oUpdatedElement, e.UpdatedField.ID, e.UpdatedField.Text);
+                UpdateEDMLElement(ref oUpdatedElement, e.UpdatedField.ID, e.UpdatedField.CurrentValue);
                 // Every validated field triggers a full rebuild, which recreates the atoms and
                 // refills the atom binding map.
                 UpdateMoleculeLayout();

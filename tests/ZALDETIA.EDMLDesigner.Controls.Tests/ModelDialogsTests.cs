@@ -105,6 +105,29 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
         }
 
         [Fact]
+        public void AStaticValueTakesThePresetAngleChosenByItsName()
+        {
+            StaticValue angle = new StaticValue("0", "Double");
+            AdvancedGraphicalEditPropertyDetailsForm form = new AdvancedGraphicalEditPropertyDetailsForm();
+            form.SourceProperties.Add(new System.Collections.Generic.KeyValuePair<AEDMLElement, AEDMLElement>(angle, (AEDMLElement)angle.DeepClone()));
+            form.Show();
+            MoleculeRenderControl molecule = Find<MoleculeRenderControl>(form, "oMoleculeRenderControl");
+            Click(molecule, molecule.Atoms.Single().Location);
+
+            EntryFieldControl value = Find<EntryFieldGroupControl>(form, "oEntryFieldTest").EntryFieldGroups.Single().EntryFields.Single(f => f.ID == "Value");
+            ComboBox box = Find<ComboBox>(value, "cbxValue");
+            box.SelectedIndex = 1;
+            Raise(box, "OnKeyDown", new KeyEventArgs(Keys.Enter));
+
+            Assert.Equal("Up Vector", box.Text);
+            Assert.Equal((System.Math.PI / 2).ToString(), ((StaticValue)form.SourceProperties.Single().Value).Value);
+            box.Text = "2.5";
+            Raise(box, "OnKeyDown", new KeyEventArgs(Keys.Enter));
+            Assert.Equal("2.5", ((StaticValue)form.SourceProperties.Single().Value).Value);
+            form.Dispose();
+        }
+
+        [Fact]
         public void AChildModelTakesTheModelAndIDChosenInItsForm()
         {
             SimpleModel sill = new SimpleModel { ID = "Sill", BackendID = 1 };

@@ -193,8 +193,9 @@ namespace ZALDETIA.EDMLDesigner.Controls.GenericDEC
             get
             {
                 // A selected list item yields its SelectedValue. Otherwise, including with an
-                // empty list, the typed text is returned as a string.
-                if (this.cbxValue.SelectedIndex >= 0) 
+                // empty list, the typed text is returned as a string (text typed over a selection,
+                // which Mono's box keeps selected, is typed text).
+                if (this.cbxValue.SelectedIndex >= 0 && this.cbxValue.Text == this.cbxValue.GetItemText(this.cbxValue.SelectedItem)) 
                 {
                     return this.cbxValue.SelectedValue;
                 }
