@@ -1,3 +1,4 @@
+using System.Linq;
 using Xunit;
 
 namespace WeltaRiaEditor.ProductGroups.Tests
@@ -13,6 +14,21 @@ namespace WeltaRiaEditor.ProductGroups.Tests
             string updated = new ProductGroupHelper().UpdateGlobalChangesSeriesXML(xml, null);
 
             Assert.Equal("<GlobalChangesSeries><SeriesList><Series><Name>S1</Name></Series></SeriesList></GlobalChangesSeries>\n", updated);
+        }
+
+        [Fact]
+        public void EachWindowSetOfTheSeriesListGetsOneProductGroupBlockInTheOrderFirstListed()
+        {
+            string xml = "<GlobalChangesSeries><SeriesList><Series><WSIDS><WSID>3</WSID><WSID>1</WSID></WSIDS></Series>"
+                + "<Series><WSIDS><WSID>3</WSID></WSIDS></Series></SeriesList></GlobalChangesSeries>";
+            // No PK database here: each window set's groups read as none.
+            var database = new System.Data.SqlClient.SqlConnection("Data Source=127.0.0.1,1;Initial Catalog=PK;Connect Timeout=2;User ID=pk;Password=pk");
+
+            var updated = new System.Xml.XmlDocument();
+            updated.LoadXml(new ProductGroupHelper().UpdateGlobalChangesSeriesXML(xml, database));
+
+            Assert.Equal(new[] { "3", "1" }, updated.SelectNodes("GlobalChangesSeries/ProductGroupWSIDS/WSID/ID").Cast<System.Xml.XmlNode>().Select(n => n.InnerText));
+            Assert.Equal(2, updated.SelectNodes("GlobalChangesSeries/ProductGroupWSIDS/WSID/ProductGroups").Count);
         }
 
         [Fact]
