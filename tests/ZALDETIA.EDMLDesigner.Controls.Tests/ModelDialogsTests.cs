@@ -64,6 +64,24 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
         }
 
         [Fact]
+        public void AStartPointLengthAndAngleLineTakesItsLengthFromTheSecondClick()
+        {
+            AddComponentForm form = new AddComponentForm();
+            form.NewComponentType = AddComponentControl.NewComponentTypes.StartPointLengthAngleLine;
+            form.Show();
+            ComponentRenderControl renderer = Find<ComponentRenderControl>(form, "oComponentRenderer");
+
+            Click(renderer, new PointF(10, renderer.Height - 20));
+            Click(renderer, new PointF(40, renderer.Height - 60));
+
+            StartPointLengthAngleLineComponent line = Assert.IsType<StartPointLengthAngleLineComponent>(form.NewComponent);
+            Assert.Equal("10", line.StartPoint.X.GetValue());
+            Assert.Equal("50", line.Length.GetValue());
+            Assert.True(Find<Button>(form, "btnAdd").Enabled);
+            form.Dispose();
+        }
+
+        [Fact]
         public void APropertysIDIsEditedOnItsCopyInTheMoleculeView()
         {
             StandardProperty width = new StandardProperty("Width", "Double", "m_Width", new StaticValue("36", "Double"));
@@ -83,6 +101,29 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
 
             Assert.Equal("Depth", ((AProperty)form.SourceProperties.Single().Value).ID);
             Assert.Equal("Width", width.ID);
+            form.Dispose();
+        }
+
+        [Fact]
+        public void AStaticValueTakesThePresetAngleChosenByItsName()
+        {
+            StaticValue angle = new StaticValue("0", "Double");
+            AdvancedGraphicalEditPropertyDetailsForm form = new AdvancedGraphicalEditPropertyDetailsForm();
+            form.SourceProperties.Add(new System.Collections.Generic.KeyValuePair<AEDMLElement, AEDMLElement>(angle, (AEDMLElement)angle.DeepClone()));
+            form.Show();
+            MoleculeRenderControl molecule = Find<MoleculeRenderControl>(form, "oMoleculeRenderControl");
+            Click(molecule, molecule.Atoms.Single().Location);
+
+            EntryFieldControl value = Find<EntryFieldGroupControl>(form, "oEntryFieldTest").EntryFieldGroups.Single().EntryFields.Single(f => f.ID == "Value");
+            ComboBox box = Find<ComboBox>(value, "cbxValue");
+            box.SelectedIndex = 1;
+            Raise(box, "OnKeyDown", new KeyEventArgs(Keys.Enter));
+
+            Assert.Equal("Up Vector", box.Text);
+            Assert.Equal((System.Math.PI / 2).ToString(), ((StaticValue)form.SourceProperties.Single().Value).Value);
+            box.Text = "2.5";
+            Raise(box, "OnKeyDown", new KeyEventArgs(Keys.Enter));
+            Assert.Equal("2.5", ((StaticValue)form.SourceProperties.Single().Value).Value);
             form.Dispose();
         }
 
