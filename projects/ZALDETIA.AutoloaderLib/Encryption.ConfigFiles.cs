@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using System.IO;
-using System.Linq;
 
 namespace ZALDETIA.AutoloaderLib
 {
@@ -13,12 +12,13 @@ namespace ZALDETIA.AutoloaderLib
         }
 
         /// <summary>
-        /// The encrypted config with the addresses of the IP config put in; the last file of each
-        /// list (an override or a localized file) wins.
+        /// The encrypted config with every later encrypted file and then every IP file merged over it
+        /// in order (an override or a localized file over its base), as TormeVex.Security merges them
+        /// with the same key and format.
         /// </summary>
         public string DecryptAndUpdateIP(List<FileInfo> encryptedFiles, List<FileInfo> ipFiles)
         {
-            return DecryptAndUpdateIP(encryptedFiles.Last().FullName, ipFiles.Last().FullName);
+            return new TormeVex.Security.Encryption(Key).DecryptAndUpdateIP(encryptedFiles, ipFiles);
         }
     }
 }
