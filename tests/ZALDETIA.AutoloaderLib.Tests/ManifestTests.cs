@@ -86,6 +86,28 @@ namespace ZALDETIA.AutoloaderLib.Tests
         }
 
         /// <summary>
+        /// With UseSCCM, application files come through SCCM: only the config's SCCMExceptionFiles (names
+        /// or wildcards, in any case) are still listed for the Autoloader to fetch.
+        /// </summary>
+        [Fact]
+        public void CompareIndividualManifest_WithSCCM_ListsOnlyTheExceptionFiles()
+        {
+            File.WriteAllText(Path.Combine(m_sRoot, "autoloader.config"), "<autoloader><servers RemoteServer1=\"http://127.0.0.1:9\" AutoloaderService=\"/AutoloaderServices.asmx\" " +
+                "SecureService=\"/SecureServices.asmx\" UseSCCM=\"true\" SCCMExceptionFiles=\"C*.EXE|bin\\other.dll\" /></autoloader>");
+            AutoloaderLib lib = new AutoloaderLib(m_sRoot);
+            lib.ParseConfigFile(m_sRoot);
+            char sep = '\\';
+            string remote = ServerManifest(Entry(sep + "bin" + sep + "b.dll", "0123456789abcdef", 3, 1), Entry(sep + "c.exe", "fedcba9876543210", 2048, 3));
+
+            string local = lib.GenerateLocalManifest(m_sRoot, remote);
+            Assert.Throws<System.Net.WebException>(() => lib.CompareManifests(local, remote, m_sRoot));
+
+            ArrayList changes = lib.CompareIndividualManifest(local, remote, m_sRoot);
+
+            Assert.Equal(sep + "c.exe", ((FileStruct)Assert.Single(changes)).FileName);
+        }
+
+        /// <summary>
         /// Run from the service, a file that needs updating is listed only when the data cache lacks it:
         /// IsCacheDataValid reports a cache folder holding the version's chunks as WRITE_LOCK_EXISTS.
         /// </summary>
