@@ -2,7 +2,7 @@ using TormeVex;
 
 namespace ZALDETIA.ActiveReports
 {
-    /// <summary>The paper size of a report (hundredths of an inch; Letter unless a layout or printer sets it).</summary>
+    /// <summary>The paper size of a report (inches, as the scheduler's print reads it; Letter unless a layout or printer sets it).</summary>
     public class ActiveReportPageSettings
     {
         public ActiveReportPageSettings(ActiveReportLayoutType LayoutType)
@@ -12,9 +12,9 @@ namespace ZALDETIA.ActiveReports
 
         public ActiveReportLayoutType LayoutType { get; private set; }
 
-        public int PaperWidth { get; set; } = 850;
+        public float PaperWidth { get; set; } = 8.5f;
 
-        public int PaperHeight { get; set; } = 1100;
+        public float PaperHeight { get; set; } = 11f;
         /// <summary>The margins, in inches.</summary>
         public float TopMargin { get; set; } = 1f;
         public float BottomMargin { get; set; } = 1f;

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Threading;
 using System.Xml;
@@ -45,17 +46,17 @@ namespace ZALDETIA.ActiveReports
             PageSettings = new ActiveReportPageSettings(LayoutType);
         }
 
-        /// <summary>Loads the layout; its root's PaperWidth and PaperHeight attributes (hundredths of an inch) size the page.</summary>
+        /// <summary>Loads the layout; its root's PaperWidth and PaperHeight attributes (inches) size the page.</summary>
         public void LoadLayoutFromXML(string XMLDefinition)
         {
             XmlDocument layout = new XmlDocument { XmlResolver = null };
             layout.LoadXml(XMLDefinition);
             using (XmlReader reader = new XmlNodeReader(layout))
                 m_oReport.LoadLayout(reader);
-            int size;
-            if (int.TryParse(layout.DocumentElement.GetAttribute("PaperWidth"), out size))
+            float size;
+            if (float.TryParse(layout.DocumentElement.GetAttribute("PaperWidth"), NumberStyles.Float, CultureInfo.InvariantCulture, out size))
                 PageSettings.PaperWidth = size;
-            if (int.TryParse(layout.DocumentElement.GetAttribute("PaperHeight"), out size))
+            if (float.TryParse(layout.DocumentElement.GetAttribute("PaperHeight"), NumberStyles.Float, CultureInfo.InvariantCulture, out size))
                 PageSettings.PaperHeight = size;
         }
 
