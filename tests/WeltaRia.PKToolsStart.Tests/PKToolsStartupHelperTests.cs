@@ -85,6 +85,9 @@ namespace WeltaRia.PKToolsStart.Tests
                 "Wait for the Autoloader.", "The Autoloader is missing.", "BOM Generator")));
             Assert.Null(MessageBoxCloser.Run(() => PKToolsStartupHelper.HandleStartupException(new Exception("Cancel"), PKToolsConfig.PKTools.BOMGenerator,
                 "Wait for the Autoloader.", "The Autoloader is missing.", "BOM Generator")));
+            // The Autoloader check that could not be made (TerminalServicesStartup's "DiagnosticsError") says the Autoloader is missing.
+            Assert.Equal("The Autoloader is missing.", MessageBoxCloser.Run(() => PKToolsStartupHelper.HandleStartupException(new Exception("DiagnosticsError"),
+                PKToolsConfig.PKTools.BOMGenerator, "Wait for the Autoloader.", "The Autoloader is missing.", "BOM Generator")));
         }
     }
 }

@@ -56,6 +56,8 @@ namespace WeltaRia.ZALDETIAMessageManager.Tests
             Assert.True(new DownloadMessagesForQuote(quote.QuotationID, appObject).DownloadMessages());
             Assert.False(File.Exists(folder + "Messages/" + user + ".txt"));
             Assert.True(new ProcessMessagesForQuote(quote.QuotationID, appObject).ProcessMessages());
+            // A processed message is not applied again: nothing changes the second time.
+            Assert.False(new ProcessMessagesForQuote(quote.QuotationID, appObject).ProcessMessages());
 
             clsQuotation loaded = new clsQuotation { QuotationID = quote.QuotationID };
             Assert.True(store.LoadQuote(ref loaded));
