@@ -300,8 +300,6 @@ Public MustInherit Class BasePatternLibrary
         CenterToCenter
         Center
         Inside
-        Distance = Equal_Daylights
-        Size = Equal_CenterLines
         FractionalLites
         SDL
         Based_from_Centerline_of_Joinery
@@ -320,12 +318,16 @@ Public MustInherit Class BasePatternLibrary
         DaylightOpening
         Layout
         Flat
-        Equal_Divisions
-        Equal_Spaces
         Fixed
         Variable
         Elliptical
         CustomNoDivision
+        ' Other names of the two divisions, declared last so that the names above keep numbers of their own:
+        ' the sunburst's (its bars between equal spaces, its centre lines equal), and Distance and Size.
+        Distance = Equal_Daylights
+        Size = Equal_CenterLines
+        Equal_Spaces = Equal_Daylights
+        Equal_Divisions = Equal_CenterLines
     End Enum
     ''' <summary>
     ''' Class to store all the joinery settings of a pattern.

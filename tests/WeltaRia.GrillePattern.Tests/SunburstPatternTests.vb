@@ -39,4 +39,29 @@ Public Class SunburstPatternTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub ALowerRectangleDividesItsWidthIntoEqualDaylightsBetweenItsVerticalBars()
+        ' A 60 by 30 pane, its lower rectangle pattern three lites wide.
+        Dim pane As New Glass With {.DOWidth = 60, .DOHeight = 30, .Width = 60, .Height = 30, .GlassShape = WindowTypes.Rectangle}
+        pane.DOSegments.AddLineSegment(0, 0, 0, 30)
+        pane.DOSegments.AddLineSegment(0, 30, 60, 30)
+        pane.DOSegments.AddLineSegment(60, 30, 60, 0)
+        pane.DOSegments.AddLineSegment(60, 0, 0, 0)
+        Dim pattern = RectanglePatternTests.LoadPattern("1315", pane, "Number of Spokes=3", "Number Of Radius Bars=0", "Lower Rectangle Pattern=Yes|No",
+                                                        "Spoke Configuration=Spokes", "Hub Type=None", "Standard Hub Type=None", "Radius Bar Type=None",
+                                                        "Scallop Configuration=None", "Springline Type=None", "Horizontal Bars=None", "Internal Spacers=No|Yes",
+                                                        "Standard Number of Spokes=3", "Standard Number of Radius Bars=0", "Rectangle Shape Type=None",
+                                                        "Additional Rectangle Options=None", "Lower Rectangle Specify Type=None", "Grille Config String= ",
+                                                        "Number of Spider Lites=0", "Distance To Scallop=0", "Solid Hub Radius=0", "Horizontal Bar Daylight Opening=0",
+                                                        "Vertical Bar Daylight Opening=0", "Align Radius Bars with All Verticals=Yes|No")
+        pane.Questions("Number Wide").SetCurrentAnswerAndAnsweredBy(pane.Questions("Number Wide").Answers.ItemByName("3"))
+        pattern.ApplyLayout()
+
+        ' The sunburst's equal spaces are the base's equal daylights (the joinery's division): two 3/4 bars leave
+        ' three daylights of 19 1/2, so the bars' centres stand at 19 7/8 and 40 1/8, from the sill to the head.
+        Dim verticals = pattern.GrilleBars.Where(Function(b) b.GrilleBarType = GrilleBarTypes.Vertical AndAlso b.DrawStartY = 0).OrderBy(Function(b) b.DrawStartX)
+        Assert.Equal({19.875F, 40.125F}, verticals.Select(Function(b) b.DrawStartX))
+        Assert.All(verticals, Sub(b) Assert.Equal(30.0F, b.DrawEndY))
+    End Sub
+
 End Class
