@@ -4,19 +4,21 @@ namespace WeltaRia
     public enum AttributesTableFormat
     {
         Normalized,
-        New,
         Version1,
-        Version2,
-        OldFormat,
-        NewFormat,
         Dimensional,
         FixedColumnName,
-        NDimensional,
         NTable,
         Standard,
         TraditionalTable,
         Simple,
         VerticalList,
         HorizontalTable,
+        // the N tables (AttributesN, AttrPricingN) under the names the lookups and the editor's new group use
+        New = Normalized,
+        Version2 = Normalized,
+        NewFormat = Normalized,
+        NDimensional = Normalized,
+        // the traditional tables (Attributes, AttrPricing)
+        OldFormat = Version1,
     }
 }

@@ -4,10 +4,11 @@ namespace WeltaRia
     public enum AttributesTableType
     {
         AttrPricing,
-        Configurator,
         Attributes,
-        FailOverToOldFormat,
-        PricingAttributes,
-        StandardAttributes,
+        // the lookups' and the editor's names of the two group tables (AttributesGroup, AttrPricingGroup)
+        Configurator = Attributes,
+        FailOverToOldFormat = Attributes,
+        StandardAttributes = Attributes,
+        PricingAttributes = AttrPricing,
     }
 }

@@ -240,6 +240,30 @@ public class LocalDataAccessTests : IDisposable
         }
     }
 
+    [Fact]
+    public void AnAttributeGroupInTheNFormatIsReadFromTheNTablesByEveryLookup()
+    {
+        // The editor stores a new lookup group's format as NDimensional; the lookups name that format
+        // Version2, New, NewFormat (attributes) and Normalized (attribute pricing).
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Version_1_0_2,
+                "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
+                "CREATE TABLE AttributesGroup (GroupID int, AttributesFormat int)",
+                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                "INSERT INTO AttributesGroup VALUES (5, " + (int)AttributesTableFormat.NDimensional + ")",
+                "INSERT INTO AttrPricingGroup VALUES (6, " + (int)AttributesTableFormat.NDimensional + ")",
+                "CREATE TABLE AttributesN (GroupID int, Attr1 text, Attr2 text, Attr3 text, AttrValue text)",
+                "INSERT INTO AttributesN VALUES (5, 'White', 'Vinyl', '-', 'W1')",
+                "CREATE TABLE AttrPricingN (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real)",
+                "INSERT INTO AttrPricingN VALUES (6, 'Color', 'White', '-', 12.5)");
+        using (LocalDataAccess data = Open())
+        {
+            Assert.Equal("W1", data.LookupAttribute("White", "Vinyl", "-", "5"));
+            Assert.Equal("W1", Assert.Single(data.LookupAttributesByAttr1And2("White", "Vinyl", 5)).Value);
+            Assert.Equal(new[] { "White", "Vinyl", "W1" }, Assert.Single(data.LookupQAFilteringTable(5)));
+            Assert.Equal(12.5f, data.LookupPricingAttr("Color", "6", "White", "-"));
+        }
+    }
+
     private class Pricing : AVSAPKLibrary { }
 
     /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class, the generic grille application and library.</summary>
