@@ -264,6 +264,28 @@ public class LocalDataAccessTests : IDisposable
         }
     }
 
+    [Fact]
+    public void AnAttributePriceIsTheNewestStartedRowOfThePriceBookAndSegmentAsked()
+    {
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Schema2,
+                "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
+                "CREATE TABLE ProductGroups (ID int, StartQuoteDate datetime, StopQuoteDate datetime)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime, PriceBook int, BizSegment text, ProdGroupID int)",
+                "INSERT INTO AttrPricing VALUES (0, 'Color', 'White', '-', 10, '2000-01-01 00:00:00', 0, '', NULL)",
+                "INSERT INTO AttrPricing VALUES (0, 'Color', 'White', '-', 20, '2010-01-01 00:00:00', NULL, NULL, NULL)",
+                "INSERT INTO AttrPricing VALUES (0, 'Color', 'White', '-', 30, '2999-01-01 00:00:00', 0, '', NULL)",
+                "INSERT INTO AttrPricing VALUES (0, 'Color', 'White', '-', 40, '2015-01-01 00:00:00', 2, '', NULL)",
+                "INSERT INTO AttrPricing VALUES (0, 'Color', 'White', '-', 50, '2016-01-01 00:00:00', 0, 'RETAIL', NULL)");
+        using (LocalDataAccess data = Open())
+        {
+            // The PK library's call: price code, group, attributes, then the price book and business segment.
+            Assert.Equal(20f, data.LookupPricingAttr("Color", "0", "White", "-"));
+            Assert.Equal(40f, data.LookupPricingAttr("Color", "0", "White", "-", 2));
+            Assert.Equal(50f, data.LookupPricingAttr("Color", "0", "White", "-", 0, "RETAIL"));
+            Assert.Equal(999999f, data.LookupPricingAttr("Color", "0", "Black", "-"));
+        }
+    }
+
     private class Pricing : AVSAPKLibrary { }
 
     /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class, the generic grille application and library.</summary>
