@@ -286,6 +286,28 @@ public class LocalDataAccessTests : IDisposable
         }
     }
 
+    [Fact]
+    public void ADimensionalAttributeIsTheExactSizesValueElseTheNextWiderThenTheNextTaller()
+    {
+        Execute("CREATE TABLE DimAttrPricing (ID text, Code text, GroupID text, Width real, Height real, AttrValue text)",
+                "INSERT INTO DimAttrPricing VALUES ('" + Guid.NewGuid() + "', 'Sash', '1', 30, 40, 'A')",
+                "INSERT INTO DimAttrPricing VALUES ('" + Guid.NewGuid() + "', 'Sash', '1', 32, 40, 'B')",
+                "INSERT INTO DimAttrPricing VALUES ('" + Guid.NewGuid() + "', 'Sash', '1', 31, 40, 'C')",
+                "INSERT INTO DimAttrPricing VALUES ('" + Guid.NewGuid() + "', 'Sash', '1', 30, 42, 'D')");
+        using (LocalDataAccess data = Open())
+        {
+            // The PK library's call: code, group, size, return code (width rounded first).
+            PricingReturnCodes code = PricingReturnCodes.NOTFOUND;
+            Assert.Equal("A", data.LookupDimAttr("Sash", "1", 30f, 40f, ref code));
+            Assert.Equal(PricingReturnCodes.DontRound, code);
+            Assert.Equal("C", data.LookupDimAttr("Sash", "1", 30.5f, 40f, ref code));
+            Assert.Equal(PricingReturnCodes.RoundWidth, code);
+            Assert.Equal("D", data.LookupDimAttr("Sash", "1", 30f, 41f, ref code));
+            Assert.Equal(PricingReturnCodes.RoundHeight, code);
+            Assert.Equal(string.Empty, data.LookupDimAttr("Sash", "1", 33f, 43f, ref code));
+        }
+    }
+
     private class Pricing : AVSAPKLibrary { }
 
     /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class, the generic grille application and library.</summary>
