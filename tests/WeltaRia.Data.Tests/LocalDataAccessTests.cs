@@ -308,6 +308,24 @@ public class LocalDataAccessTests : IDisposable
         }
     }
 
+    [Fact]
+    public void TheProductFiltersOfTheContextHideTheirWindowSetsSaveThoseAnInverseFilterKeeps()
+    {
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Version_4_1_4,
+                "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
+                "CREATE TABLE ProductFilters (ID int, PKClientGroupingID int, SecuritySettingName text, ConfiguratorContext int, FilterDirection int)",
+                "INSERT INTO ProductFilters VALUES (1, NULL, NULL, NULL, 0)",
+                "INSERT INTO ProductFilters VALUES (2, NULL, NULL, NULL, 1)",
+                "INSERT INTO ProductFilters VALUES (3, NULL, NULL, " + (int)WebConfiguratorContext.Inspire + ", 0)",
+                "CREATE TABLE ProductFiltersToWindowSets (ProductFilterID int, WindowSetID int)",
+                "INSERT INTO ProductFiltersToWindowSets VALUES (1, 7), (1, 8), (2, 8), (3, 9)");
+        using (LocalDataAccess data = Open())
+        {
+            // Filter 1 hides 7 and 8, the inverse filter 2 keeps 8, filter 3 is another context's.
+            Assert.Equal(new[] { 7 }, data.GetFilteredWindowSetIDs());
+        }
+    }
+
     private class Pricing : AVSAPKLibrary { }
 
     /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class, the generic grille application and library.</summary>
