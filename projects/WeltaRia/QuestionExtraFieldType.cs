@@ -3,6 +3,15 @@ namespace WeltaRia
     /// <summary>The kind of question whose extra fields are read.</summary>
     public enum QuestionExtraFieldType
     {
+        // numbered as the editor's copy (273's generated enums), under which it stores the fields
+        Undefined = 0,
+        Window = 1,
+        Wrapping = 2,
+        WindowDimension = 3,
+        WindowsetDimension = 4,
+        GrillePatternQuestion = 8,
+        WindowsetLayout = 16,
+        // the kinds the data access reads by kind alone
         Webset,
         DimensionId,
         QuestionInstanceId,
@@ -10,12 +19,5 @@ namespace WeltaRia
         WindowSetStatus,
         AnswerIdentifier,
         DataMethod,
-        Undefined,
-        Window,
-        WindowsetDimension,
-        WindowDimension,
-        GrillePatternQuestion,
-        WindowsetLayout,
-        Wrapping,
     }
 }

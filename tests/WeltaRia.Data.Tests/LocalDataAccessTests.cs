@@ -326,6 +326,23 @@ public class LocalDataAccessTests : IDisposable
         }
     }
 
+    [Fact]
+    public void AQuestionsExtraFieldsAreReadUnderTheKindNumberTheEditorStoresThemUnder()
+    {
+        // The editor stores a question's extra fields under its QuestionExtraFieldType (273's generated
+        // enums): a window question's under 1, a layout question's under 16.
+        Guid window = Guid.NewGuid(), layout = Guid.NewGuid();
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.AddedQuestionExtraFieldTables,
+                "CREATE TABLE QuestionExtraValues (QuestionType int, QuestionIntID int, QuestionID text, FieldName text, Value text)",
+                "INSERT INTO QuestionExtraValues VALUES (1, 0, '" + window + "', 'Color', 'White')",
+                "INSERT INTO QuestionExtraValues VALUES (16, 0, '" + layout + "', 'Mulling', 'Side')");
+        using (LocalDataAccess data = Open())
+        {
+            Assert.Equal("White", Assert.Single(data.GetQuestionExtraFields(window, QuestionExtraFieldType.Window)).Value);
+            Assert.Equal("Side", Assert.Single(data.GetQuestionExtraFields(layout, QuestionExtraFieldType.WindowsetLayout)).Value);
+        }
+    }
+
     private class Pricing : AVSAPKLibrary { }
 
     /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class, the generic grille application and library.</summary>
