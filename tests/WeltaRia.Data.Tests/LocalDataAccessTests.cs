@@ -343,6 +343,27 @@ public class LocalDataAccessTests : IDisposable
         }
     }
 
+    [Fact]
+    public void ANomenclaturesEffectiveVersionIsItsLatestThatStartsByTheQuotesDate()
+    {
+        string today = DateTime.Today.ToString("yyyy-MM-dd HH:mm:ss"), later = DateTime.Today.AddDays(10).ToString("yyyy-MM-dd HH:mm:ss");
+        Execute("CREATE TABLE Nomenclatures (ID int, BackendName text, WindowSetID int)",
+                "INSERT INTO Nomenclatures VALUES (1, 'DH', 7)",
+                "CREATE TABLE NomenclatureVersions (ID int, NomenclatureID int, BackendName text, DisplayName text, EffectiveFrom datetime)",
+                "INSERT INTO NomenclatureVersions VALUES (10, 1, 'DH2000', 'Double Hung 2000', '2000-01-01 00:00:00')",
+                "INSERT INTO NomenclatureVersions VALUES (11, 1, 'DHToday', 'Double Hung today', '" + today + "')",
+                "INSERT INTO NomenclatureVersions VALUES (12, 1, 'DHLater', 'Double Hung later', '" + later + "')");
+        using (LocalDataAccess data = Open())
+        {
+            // The configurator's nomenclature step asks for the window set's version (effective on the quote's date, today).
+            NomenclatureVersion version = data.GetEffectiveNomenclatureVersion(7);
+
+            Assert.Equal("DHToday", version.VersionBackendName);
+            Assert.Equal("DH", version.NomenclatureBackendName);
+            Assert.Equal("Double Hung", version.WindowSetDisplayName);
+        }
+    }
+
     private class Pricing : AVSAPKLibrary { }
 
     /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class, the generic grille application and library.</summary>
