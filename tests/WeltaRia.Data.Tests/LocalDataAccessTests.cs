@@ -240,6 +240,130 @@ public class LocalDataAccessTests : IDisposable
         }
     }
 
+    [Fact]
+    public void AnAttributeGroupInTheNFormatIsReadFromTheNTablesByEveryLookup()
+    {
+        // The editor stores a new lookup group's format as NDimensional; the lookups name that format
+        // Version2, New, NewFormat (attributes) and Normalized (attribute pricing).
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Version_1_0_2,
+                "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
+                "CREATE TABLE AttributesGroup (GroupID int, AttributesFormat int)",
+                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                "INSERT INTO AttributesGroup VALUES (5, " + (int)AttributesTableFormat.NDimensional + ")",
+                "INSERT INTO AttrPricingGroup VALUES (6, " + (int)AttributesTableFormat.NDimensional + ")",
+                "CREATE TABLE AttributesN (GroupID int, Attr1 text, Attr2 text, Attr3 text, AttrValue text)",
+                "INSERT INTO AttributesN VALUES (5, 'White', 'Vinyl', '-', 'W1')",
+                "CREATE TABLE AttrPricingN (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real)",
+                "INSERT INTO AttrPricingN VALUES (6, 'Color', 'White', '-', 12.5)");
+        using (LocalDataAccess data = Open())
+        {
+            Assert.Equal("W1", data.LookupAttribute("White", "Vinyl", "-", "5"));
+            Assert.Equal("W1", Assert.Single(data.LookupAttributesByAttr1And2("White", "Vinyl", 5)).Value);
+            Assert.Equal(new[] { "White", "Vinyl", "W1" }, Assert.Single(data.LookupQAFilteringTable(5)));
+            Assert.Equal(12.5f, data.LookupPricingAttr("Color", "6", "White", "-"));
+        }
+    }
+
+    [Fact]
+    public void AnAttributePriceIsTheNewestStartedRowOfThePriceBookAndSegmentAsked()
+    {
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Schema2,
+                "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
+                "CREATE TABLE ProductGroups (ID int, StartQuoteDate datetime, StopQuoteDate datetime)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime, PriceBook int, BizSegment text, ProdGroupID int)",
+                "INSERT INTO AttrPricing VALUES (0, 'Color', 'White', '-', 10, '2000-01-01 00:00:00', 0, '', NULL)",
+                "INSERT INTO AttrPricing VALUES (0, 'Color', 'White', '-', 20, '2010-01-01 00:00:00', NULL, NULL, NULL)",
+                "INSERT INTO AttrPricing VALUES (0, 'Color', 'White', '-', 30, '2999-01-01 00:00:00', 0, '', NULL)",
+                "INSERT INTO AttrPricing VALUES (0, 'Color', 'White', '-', 40, '2015-01-01 00:00:00', 2, '', NULL)",
+                "INSERT INTO AttrPricing VALUES (0, 'Color', 'White', '-', 50, '2016-01-01 00:00:00', 0, 'RETAIL', NULL)");
+        using (LocalDataAccess data = Open())
+        {
+            // The PK library's call: price code, group, attributes, then the price book and business segment.
+            Assert.Equal(20f, data.LookupPricingAttr("Color", "0", "White", "-"));
+            Assert.Equal(40f, data.LookupPricingAttr("Color", "0", "White", "-", 2));
+            Assert.Equal(50f, data.LookupPricingAttr("Color", "0", "White", "-", 0, "RETAIL"));
+            Assert.Equal(999999f, data.LookupPricingAttr("Color", "0", "Black", "-"));
+        }
+    }
+
+    [Fact]
+    public void ADimensionalAttributeIsTheExactSizesValueElseTheNextWiderThenTheNextTaller()
+    {
+        Execute("CREATE TABLE DimAttrPricing (ID text, Code text, GroupID text, Width real, Height real, AttrValue text)",
+                "INSERT INTO DimAttrPricing VALUES ('" + Guid.NewGuid() + "', 'Sash', '1', 30, 40, 'A')",
+                "INSERT INTO DimAttrPricing VALUES ('" + Guid.NewGuid() + "', 'Sash', '1', 32, 40, 'B')",
+                "INSERT INTO DimAttrPricing VALUES ('" + Guid.NewGuid() + "', 'Sash', '1', 31, 40, 'C')",
+                "INSERT INTO DimAttrPricing VALUES ('" + Guid.NewGuid() + "', 'Sash', '1', 30, 42, 'D')");
+        using (LocalDataAccess data = Open())
+        {
+            // The PK library's call: code, group, size, return code (width rounded first).
+            PricingReturnCodes code = PricingReturnCodes.NOTFOUND;
+            Assert.Equal("A", data.LookupDimAttr("Sash", "1", 30f, 40f, ref code));
+            Assert.Equal(PricingReturnCodes.DontRound, code);
+            Assert.Equal("C", data.LookupDimAttr("Sash", "1", 30.5f, 40f, ref code));
+            Assert.Equal(PricingReturnCodes.RoundWidth, code);
+            Assert.Equal("D", data.LookupDimAttr("Sash", "1", 30f, 41f, ref code));
+            Assert.Equal(PricingReturnCodes.RoundHeight, code);
+            Assert.Equal(string.Empty, data.LookupDimAttr("Sash", "1", 33f, 43f, ref code));
+        }
+    }
+
+    [Fact]
+    public void TheProductFiltersOfTheContextHideTheirWindowSetsSaveThoseAnInverseFilterKeeps()
+    {
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Version_4_1_4,
+                "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
+                "CREATE TABLE ProductFilters (ID int, PKClientGroupingID int, SecuritySettingName text, ConfiguratorContext int, FilterDirection int)",
+                "INSERT INTO ProductFilters VALUES (1, NULL, NULL, NULL, 0)",
+                "INSERT INTO ProductFilters VALUES (2, NULL, NULL, NULL, 1)",
+                "INSERT INTO ProductFilters VALUES (3, NULL, NULL, " + (int)WebConfiguratorContext.Inspire + ", 0)",
+                "CREATE TABLE ProductFiltersToWindowSets (ProductFilterID int, WindowSetID int)",
+                "INSERT INTO ProductFiltersToWindowSets VALUES (1, 7), (1, 8), (2, 8), (3, 9)");
+        using (LocalDataAccess data = Open())
+        {
+            // Filter 1 hides 7 and 8, the inverse filter 2 keeps 8, filter 3 is another context's.
+            Assert.Equal(new[] { 7 }, data.GetFilteredWindowSetIDs());
+        }
+    }
+
+    [Fact]
+    public void AQuestionsExtraFieldsAreReadUnderTheKindNumberTheEditorStoresThemUnder()
+    {
+        // The editor stores a question's extra fields under its QuestionExtraFieldType (273's generated
+        // enums): a window question's under 1, a layout question's under 16.
+        Guid window = Guid.NewGuid(), layout = Guid.NewGuid();
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.AddedQuestionExtraFieldTables,
+                "CREATE TABLE QuestionExtraValues (QuestionType int, QuestionIntID int, QuestionID text, FieldName text, Value text)",
+                "INSERT INTO QuestionExtraValues VALUES (1, 0, '" + window + "', 'Color', 'White')",
+                "INSERT INTO QuestionExtraValues VALUES (16, 0, '" + layout + "', 'Mulling', 'Side')");
+        using (LocalDataAccess data = Open())
+        {
+            Assert.Equal("White", Assert.Single(data.GetQuestionExtraFields(window, QuestionExtraFieldType.Window)).Value);
+            Assert.Equal("Side", Assert.Single(data.GetQuestionExtraFields(layout, QuestionExtraFieldType.WindowsetLayout)).Value);
+        }
+    }
+
+    [Fact]
+    public void ANomenclaturesEffectiveVersionIsItsLatestThatStartsByTheQuotesDate()
+    {
+        string today = DateTime.Today.ToString("yyyy-MM-dd HH:mm:ss"), later = DateTime.Today.AddDays(10).ToString("yyyy-MM-dd HH:mm:ss");
+        Execute("CREATE TABLE Nomenclatures (ID int, BackendName text, WindowSetID int)",
+                "INSERT INTO Nomenclatures VALUES (1, 'DH', 7)",
+                "CREATE TABLE NomenclatureVersions (ID int, NomenclatureID int, BackendName text, DisplayName text, EffectiveFrom datetime)",
+                "INSERT INTO NomenclatureVersions VALUES (10, 1, 'DH2000', 'Double Hung 2000', '2000-01-01 00:00:00')",
+                "INSERT INTO NomenclatureVersions VALUES (11, 1, 'DHToday', 'Double Hung today', '" + today + "')",
+                "INSERT INTO NomenclatureVersions VALUES (12, 1, 'DHLater', 'Double Hung later', '" + later + "')");
+        using (LocalDataAccess data = Open())
+        {
+            // The configurator's nomenclature step asks for the window set's version (effective on the quote's date, today).
+            NomenclatureVersion version = data.GetEffectiveNomenclatureVersion(7);
+
+            Assert.Equal("DHToday", version.VersionBackendName);
+            Assert.Equal("DH", version.NomenclatureBackendName);
+            Assert.Equal("Double Hung", version.WindowSetDisplayName);
+        }
+    }
+
     private class Pricing : AVSAPKLibrary { }
 
     /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class, the generic grille application and library.</summary>
