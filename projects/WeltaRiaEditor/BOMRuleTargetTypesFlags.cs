@@ -10,7 +10,7 @@ namespace WeltaRiaEditor
         Part = 8,
         Performance = 16,
         Window = 32,
-        Wrap = 64,
+        Wrap = Wrapping,
         Wrapping = 128,
         All = Assembly | Mull | Part | Performance | Window | Wrap | Wrapping
     }
