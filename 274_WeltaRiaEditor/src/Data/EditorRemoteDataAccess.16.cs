@@ -39,9 +39,10 @@ namespace WeltaRiaEditor.Data
           switch (useType)
           {
             case RuleLookupUseTypes.DrawingParameter:
-              // Drawing parameter tables only exist as templates, so @LookupType is bound below
-              // but never referenced by this query.
-              if (lookupType == RuleLookupTypes.Template)
+              // Drawing parameter tables are listed under the lookup type their form and the
+              // import/export manager pass (Dimensional); @LookupType is bound below but never
+              // referenced by this query.
+              if (lookupType == RuleLookupTypes.Dimensional)
                 cmd.CommandText = "SELECT ID, Name FROM DrawingParameterLookupTables";
               else
                 throw new ArgumentException(
