@@ -67,7 +67,6 @@ namespace WeltaRiaEditor
         PartCode,
         PartDescription,
         PartExclusion,
-        PartIDValue,
         PartInstr,
         PartInstruction,
         PartInstructionExclusion,
@@ -76,7 +75,6 @@ namespace WeltaRiaEditor
         PartQuantity,
         PartValue,
         PartWarehouseLocation,
-        PartWarehouseLocationValue,
         PartWhseLocation,
         Parts,
         PreProductionInstruction,
@@ -101,6 +99,9 @@ namespace WeltaRiaEditor
         SubUnit,
         SubUnitCharacteristics,
         UnitAccessory,
-        UnitIntegrationID
+        UnitIntegrationID,
+        // The script generator's names of the part code and warehouse location categories the BOM helpers give
+        PartIDValue = PartCode,
+        PartWarehouseLocationValue = PartWarehouseLocation
     }
 }

@@ -23,21 +23,33 @@ namespace WeltaRiaEditor.Tests
             }
         }
 
-        [Fact]
-        public void TheScriptGeneratorWritesAWrappingExclusionRuleUnderTheWrappingNames()
+        /// <summary>The BOM script generator's exclusion or value functions for one rule type, as the script generator loops them.</summary>
+        private static string BOMScript(string generate, SimpleRuleTypes ruleType)
         {
-            // The script generator loops the BOM target types and writes each target's exclusion function.
-            BOMRuleTargetTypesFlags wrapping = BOMHelperFunctions.GetBOMRuleTargetType(SimpleRuleTypes.WrappingPartExclusion);
-            Assert.Contains(wrapping, BOMHelperFunctions.GetBOMRuleTargetTypes());
             Type bom = typeof(PKScriptGenerator.ScriptGenerator).Assembly.GetType("WeltaRiaEditor.PKScriptGenerator.BOMScriptGenerator");
             object generator = Activator.CreateInstance(bom, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public, null,
                 new object[] { new PKScriptGenerator.GenerateScriptOptions(), new NoRules().GetTransparentProxy() }, null);
+            object function = ((System.Collections.IList)bom.GetMethod(generate).Invoke(generator, new object[] { BOMHelperFunctions.GetBOMRuleTargetType(ruleType),
+                BOMHelperFunctions.GetBOMRuleCategory(ruleType), ruleType, new BOMSupportRecords(), null }))[0];
+            return (string)function.GetType().GetField("Script").GetValue(function);
+        }
 
-            object function = ((System.Collections.IList)bom.GetMethod("GenerateExclusionScript").Invoke(generator,
-                new object[] { wrapping, BOMRuleCategories.PartExclusion, SimpleRuleTypes.WrappingPartExclusion, new BOMSupportRecords(), null }))[0];
+        [Fact]
+        public void TheScriptGeneratorWritesAWrappingExclusionRuleUnderTheWrappingNames()
+        {
+            Assert.Contains(BOMHelperFunctions.GetBOMRuleTargetType(SimpleRuleTypes.WrappingPartExclusion), BOMHelperFunctions.GetBOMRuleTargetTypes());
 
             Assert.Contains("Function CSWrappingAssemblyPartFiltering(ByVal SourceCommon As AVSACommon, ByVal AssemblyID As Integer, ByVal PartID As Integer) As Boolean",
-                (string)function.GetType().GetField("Script").GetValue(function));
+                BOMScript("GenerateExclusionScript", SimpleRuleTypes.WrappingPartExclusion));
+        }
+
+        [Fact]
+        public void TheScriptGeneratorWritesPartCodeAndWarehouseLocationValueRulesUnderTheirFunctions()
+        {
+            Assert.Contains("Function GetPartIDValue(ByVal SourceWindow As AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String",
+                BOMScript("GenerateValueScript", SimpleRuleTypes.WindowPartCode));
+            Assert.Contains("Function GetPartWarehouseLocationValue(ByVal SourceWindow As AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String",
+                BOMScript("GenerateValueScript", SimpleRuleTypes.WindowPartWarehouseLocation));
         }
     }
 }
