@@ -40,23 +40,33 @@ namespace WeltaRiaEditor.Data
             switch (category)
             {
                 case BOMRuleCategories.Assembly:
+                case BOMRuleCategories.AssemblyExclusion:
                     AssemblyID = targetID;
                     break;
                 case BOMRuleCategories.Instruction:
                 case BOMRuleCategories.PreProductionInstruction:
+                case BOMRuleCategories.AssemblyInstructionExclusion:
+                case BOMRuleCategories.AssemblyInstructionValue:
                     RoutingCodeID = targetID;
                     break;
                 case BOMRuleCategories.Part:
                 case BOMRuleCategories.RuledPartApplicability:
                 case BOMRuleCategories.RuledPartPhantom:
                 case BOMRuleCategories.BillOfMaterials:
+                case BOMRuleCategories.PartExclusion:
+                case BOMRuleCategories.PartValue:
+                case BOMRuleCategories.PartCode:
+                case BOMRuleCategories.PartWarehouseLocation:
                     PartID = targetID;
                     break;
                 case BOMRuleCategories.PartInstruction:
                 case BOMRuleCategories.RuledPartInstruction:
+                case BOMRuleCategories.PartInstructionExclusion:
+                case BOMRuleCategories.PartInstructionValue:
                     PartInstructionID = targetID;
                     break;
                 case BOMRuleCategories.RoutingCode:
+                case BOMRuleCategories.RoutingCodeExclusion:
                     InstructionID = targetID;
                     break;
                 default:
@@ -320,6 +330,7 @@ namespace WeltaRiaEditor.Data
                         switch (category)
                         {
                             case BOMRuleCategories.Assembly:
+                            case BOMRuleCategories.AssemblyExclusion:
                                 // The command and its @RuleListID parameter are reused. Only the
                                 // text changes, and the first reader is already disposed at this
                                 // point.
@@ -329,15 +340,24 @@ namespace WeltaRiaEditor.Data
                             case BOMRuleCategories.PartInstruction:
                             case BOMRuleCategories.PreProductionInstruction:
                             case BOMRuleCategories.RuledPartInstruction:
+                            case BOMRuleCategories.AssemblyInstructionExclusion:
+                            case BOMRuleCategories.AssemblyInstructionValue:
+                            case BOMRuleCategories.PartInstructionExclusion:
+                            case BOMRuleCategories.PartInstructionValue:
                                 sqlc.CommandText = "SELECT bi.inst_Name, bi.inst_ID FROM RuleList rl LEFT JOIN BOM_Instructions bi ON bi.inst_ID = rl.InstructionID WHERE rl.RuleListID = @RuleListID";
                                 break;
                             case BOMRuleCategories.Part:
                             case BOMRuleCategories.RuledPartApplicability:
                             case BOMRuleCategories.RuledPartPhantom:
                             case BOMRuleCategories.BillOfMaterials:
+                            case BOMRuleCategories.PartExclusion:
+                            case BOMRuleCategories.PartValue:
+                            case BOMRuleCategories.PartCode:
+                            case BOMRuleCategories.PartWarehouseLocation:
                                 sqlc.CommandText = "SELECT bp.prt_Name, bp.prt_ID FROM RuleList rl LEFT JOIN BOM_Parts bp ON bp.prt_ID = rl.PartID WHERE rl.RuleListID = @RuleListID";
                                 break;
                             case BOMRuleCategories.RoutingCode:
+                            case BOMRuleCategories.RoutingCodeExclusion:
                                 sqlc.CommandText = "SELECT rc.rc_Code, rc.rc_ID FROM RuleList rl LEFT JOIN BOM_RoutingCodes rc ON rc.rc_ID = rl.RoutingCodeID WHERE rl.RuleListID = @RuleListID";
                                 break;
                             default:
