@@ -600,12 +600,15 @@ namespace WeltaRiaEditor.Data
                 switch (BOMHelperFunctions.GetBOMRuleCategory(RuleBeingLoaded.RuleType))
                 {
                     case BOMRuleCategories.ASSEMBLY:
+                    case BOMRuleCategories.AssemblyExclusion:
                         RuleAction.TrueTargetID = RuleAction.TargetAssemblyID;
                         if (RuleAction.TargetAssembly != null)
                             RuleAction.TrueTargetName = RuleAction.TargetAssembly.Name;
                         break;
                     case BOMRuleCategories.ASSEMBLY_INSTRUCTIONS:
                     case BOMRuleCategories.ASSEMBLY_SPECIAL_INSTRUCTIONS:
+                    case BOMRuleCategories.AssemblyInstructionExclusion:
+                    case BOMRuleCategories.AssemblyInstructionValue:
                         RuleAction.TrueTargetID = RuleAction.TargetAssmInstrID;
                         if (RuleAction.TargetAssmInstr != null)
                             RuleAction.TrueTargetName = RuleAction.TargetAssmInstr.Name;
@@ -614,17 +617,24 @@ namespace WeltaRiaEditor.Data
                     case BOMRuleCategories.PART_OPERATION:
                     case BOMRuleCategories.SPECIAL_PART:
                     case BOMRuleCategories.SPECIAL_NOTES:
+                    case BOMRuleCategories.PartExclusion:
+                    case BOMRuleCategories.PartValue:
+                    case BOMRuleCategories.PartCode:
+                    case BOMRuleCategories.PartWarehouseLocation:
                         RuleAction.TrueTargetID = RuleAction.TargetPartID;
                         if (RuleAction.TargetPart != null)
                             RuleAction.TrueTargetName = RuleAction.TargetPart.Name;
                         break;                    
                     case BOMRuleCategories.PART_INSTRUCTIONS:
                     case BOMRuleCategories.SPECIAL_PART_INSTRUCTIONS:
+                    case BOMRuleCategories.PartInstructionExclusion:
+                    case BOMRuleCategories.PartInstructionValue:
                         RuleAction.TrueTargetID = RuleAction.TargetPartInstrID;
                         if (RuleAction.TargetPartInstr != null)
                             RuleAction.TrueTargetName = RuleAction.TargetPartInstr.Name;
                         break;
                     case BOMRuleCategories.ROUTING_CODE:
+                    case BOMRuleCategories.RoutingCodeExclusion:
                         RuleAction.TrueTargetID = RuleAction.TargetRoutingCodeID;
                         if (RuleAction.TargetRoutingCode != null)
                             RuleAction.TrueTargetName = RuleAction.TargetRoutingCode.Name;
