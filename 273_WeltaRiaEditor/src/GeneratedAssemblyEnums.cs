@@ -687,8 +687,6 @@ namespace WeltaRiaEditor
         Range,
         AttributeRule,
         NotSelected,
-        NonDimensional,
-        Dimensional,
         DimensionRule,
         ConditionalRule,
         Basic,
@@ -701,6 +699,9 @@ namespace WeltaRiaEditor
         // 278, 271, 239: members of another version
         Direct,
         None = NotSet,
+        // The lookup types the tables are stored under (1 dimension, 2 attribute, as 274's and 239's queries read them)
+        Dimensional = Dimension,
+        NonDimensional = Attribute,
         NoDimRules = NonDimensional,
     }
     

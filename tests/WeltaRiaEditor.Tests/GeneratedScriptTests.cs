@@ -7,7 +7,7 @@ using Xunit;
 
 namespace WeltaRiaEditor.Tests
 {
-    public class BOMRuleTargetTests
+    public class GeneratedScriptTests
     {
         /// <summary>The editor's data access with no rules: each read returns an empty value of its type.</summary>
         private class NoRules : RealProxy
@@ -23,12 +23,19 @@ namespace WeltaRiaEditor.Tests
             }
         }
 
+        /// <summary>One of the script generator's generators (internal to it) over a data access with no rules.</summary>
+        private static object Generator(string name, out Type type)
+        {
+            type = typeof(PKScriptGenerator.ScriptGenerator).Assembly.GetType("WeltaRiaEditor.PKScriptGenerator." + name);
+            return Activator.CreateInstance(type, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public, null,
+                new object[] { new PKScriptGenerator.GenerateScriptOptions(), new NoRules().GetTransparentProxy() }, null);
+        }
+
         /// <summary>The BOM script generator's exclusion or value functions for one rule type, as the script generator loops them.</summary>
         private static string BOMScript(string generate, SimpleRuleTypes ruleType)
         {
-            Type bom = typeof(PKScriptGenerator.ScriptGenerator).Assembly.GetType("WeltaRiaEditor.PKScriptGenerator.BOMScriptGenerator");
-            object generator = Activator.CreateInstance(bom, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public, null,
-                new object[] { new PKScriptGenerator.GenerateScriptOptions(), new NoRules().GetTransparentProxy() }, null);
+            Type bom;
+            object generator = Generator("BOMScriptGenerator", out bom);
             object function = ((System.Collections.IList)bom.GetMethod(generate).Invoke(generator, new object[] { BOMHelperFunctions.GetBOMRuleTargetType(ruleType),
                 BOMHelperFunctions.GetBOMRuleCategory(ruleType), ruleType, new BOMSupportRecords(), null }))[0];
             return (string)function.GetType().GetField("Script").GetValue(function);
@@ -50,6 +57,24 @@ namespace WeltaRiaEditor.Tests
                 BOMScript("GenerateValueScript", SimpleRuleTypes.WindowPartCode));
             Assert.Contains("Function GetPartWarehouseLocationValue(ByVal SourceWindow As AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String",
                 BOMScript("GenerateValueScript", SimpleRuleTypes.WindowPartWarehouseLocation));
+        }
+
+        [Fact]
+        public void ADimensionTableAsTheDatabaseHoldsItIsLookedUpByTheUnitsSize()
+        {
+            // 274's attribute group queries (and 239's translations) take lookup type 1 as a dimension table, 2 as an attribute table.
+            var table = new RuleLookup { Name = "Sizes", LookupType = (RuleLookupTypes)1, CalcDimension = CustomCalculationDimensions.None };
+            RuleDefinition rule = RuleDefinition.ReturnNewBlankRule(SimpleRuleTypes.WindowQADefault);
+            rule.ActionInformation.RuleLookupTableID = 3;
+            rule.ActionInformation.RuleLookup = table;
+            Type type;
+            object generator = Generator("SimpleRuleScriptGenerator", out type);
+            var script = new System.Text.StringBuilder();
+            type.GetMethod("Clear", BindingFlags.Instance | BindingFlags.NonPublic, null, Type.EmptyTypes, null).Invoke(generator, null);
+
+            type.GetMethod("GenerateRuleLookup", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(generator, new object[] { script, table, rule, new Version(3, 5, 1020, 0) });
+
+            Assert.Contains("sTmp = DataAccess.LookupDimAttrBestFit(\"Sizes\"", script.ToString());
         }
     }
 }
