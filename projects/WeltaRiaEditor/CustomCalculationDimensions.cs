@@ -3,7 +3,6 @@ namespace WeltaRiaEditor
     public enum CustomCalculationDimensions
     {
         GlassSizes,
-        None,
         NotSet,
         OverallRoughOpening,
         OverallUnit,
@@ -12,6 +11,8 @@ namespace WeltaRiaEditor
         UnitSizes,
         WindowGroup,
         WindowGroupSizes,
-        WindowSet
+        WindowSet,
+        // No calculation dimension: the generator's name of the one a new lookup table or calculation has
+        None = NotSet
     }
 }
