@@ -12,7 +12,8 @@ namespace WeltaRiaEditor
         DimensionRange,
         MullLengthRange,
         MullThicknessRange,
-        NonDim,
+        // The attribute (non-dimensional) table under the name the lookup grid builds a BOM value table with
+        NonDim = Attribute,
         // The range kinds under the names the script generator and the range lookups form use
         RangeRoutingCode = DimensionRange,
         RangeMullLength = MullLengthRange,
