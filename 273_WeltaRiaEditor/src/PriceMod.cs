@@ -114,16 +114,21 @@ namespace WeltaRiaEditor
         {
             switch (PMType)
             {
-                case PriceModTypes.PerWrapping:
                 case PriceModTypes.PerUnit:
                 case PriceModTypes.PerGlass:
                 case PriceModTypes.PerSlab:
-                case PriceModTypes.PerMull:
                 case PriceModTypes.PerStile:
                 case PriceModTypes.PerRail:
                 case PriceModTypes.PerWindowset:
                 case PriceModTypes.PerSash:
                     return PMType.ToString().ToLower().Insert("Per".Length, " ");
+
+                // Named here: the generator's aliases (Common, StandardMull) share their values, and ToString may give those.
+                case PriceModTypes.PerWrapping:
+                    return "per wrapping";
+
+                case PriceModTypes.PerMull:
+                    return "per mull";
 
                 case PriceModTypes.PerContinuousMull:
                     return "per continuous mull";

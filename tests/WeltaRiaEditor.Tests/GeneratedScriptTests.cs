@@ -77,5 +77,18 @@ namespace WeltaRiaEditor.Tests
 
             Assert.Contains("sTmp = DataAccess.LookupDimAttrBestFit(\"Sizes\"", script.ToString());
         }
+    
+        [Fact]
+        public void ALookupTheTargetPriceModCannotTakeIsRefusedWithThePriceModsType()
+        {
+            var table = new RuleLookup { Name = "Panels", LookupType = RuleLookupTypes.Dimensional, CalcDimension = CustomCalculationDimensions.SubUnit };
+            Type type;
+            object generator = Generator("PricingScriptGenerator", out type);
+
+            var refusal = Assert.Throws<TargetInvocationException>(() => type.GetMethod("GeneratePricingActionLookup", BindingFlags.Instance | BindingFlags.NonPublic)
+                .Invoke(generator, new object[] { new System.Text.StringBuilder(), table, new PriceMod { Name = "Freight", Type = PriceModTypes.PerWrapping }, new Version(3, 5, 1020, 0) }));
+
+            Assert.Equal("Panels cannot be used to set a per wrapping price modifier Freight", refusal.InnerException.Message);
+        }
     }
 }
