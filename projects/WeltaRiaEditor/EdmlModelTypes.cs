@@ -8,7 +8,8 @@ namespace WeltaRiaEditor
         ComplexModel,
         BaseComponent,
         GenericType,
-        Model,
+        // 026's simple model control checks a new model's name against the library's simple models.
+        Model = SimpleModel,
         // 239's compression and 271's model loader name the two model types so.
         Complex = ComplexModel,
         Simple = SimpleModel
