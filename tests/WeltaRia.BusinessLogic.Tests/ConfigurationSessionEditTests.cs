@@ -170,6 +170,42 @@ namespace WeltaRia.BusinessLogic.Tests
         }
     
 
+        /// <summary>The brand's library letting a line's tag (text) and width (a number) differ between the lines built, both required.</summary>
+        private class BuildMoreLibrary : BrandLibrary
+        {
+            public override void GetBuildMoreInfo(BuildMoreParameters parameters)
+            {
+                parameters.Questions.Add(new BuildMoreQuestion { CommonDescriptor = "Tag", DisplayName = "Tag", QuestionDisplayType = BuildMoreQuestionDisplayType.Text, Required = true });
+                parameters.Questions.Add(new BuildMoreQuestion { CommonDescriptor = "Width", DisplayName = "Width", QuestionDisplayType = BuildMoreQuestionDisplayType.FloatText, Required = true });
+            }
+        }
+
+        /// <summary>Build more refuses a line that leaves a required answer blank or a question unanswered, before any line is made.</summary>
+        [Fact]
+        public void BuildMoreRefusesALineMissingARequiredAnswer()
+        {
+            var session = EditLineOfOneWindow();
+            session.WindowGroup.LibraryObject = new BuildMoreLibrary();
+            Func<string, string, BuildMoreLine> line = (tag, width) => new BuildMoreLine
+            {
+                Quantity = 1,
+                QuestionAnswers = new System.Collections.Generic.List<BuildMoreQuestionAnswer>
+                {
+                    new BuildMoreQuestionAnswer { CommonDescriptor = "Tag", QuestionDisplayType = BuildMoreQuestionDisplayType.Text, Answer = tag },
+                    new BuildMoreQuestionAnswer { CommonDescriptor = "Width", QuestionDisplayType = BuildMoreQuestionDisplayType.FloatText, Answer = width },
+                },
+            };
+            var tagOnly = line("A", null);
+            tagOnly.QuestionAnswers.RemoveAt(1);
+
+            Assert.Equal(string.Format(Resources.Strings.BuildMoreMissingRequiredAnswer, "Tag"), session.CreateLinesForBuildMore(new System.Collections.Generic.List<BuildMoreLine> { line(" ", "30") }));
+            Assert.Equal(string.Format(Resources.Strings.BuildMoreMissingRequiredAnswer, "Width"), session.CreateLinesForBuildMore(new System.Collections.Generic.List<BuildMoreLine> { line("A", "30"), line("B", "") }));
+            Assert.Equal(string.Format(Resources.Strings.BuildMoreMissingRequiredAnswer, "Width"), session.CreateLinesForBuildMore(new System.Collections.Generic.List<BuildMoreLine> { tagOnly }));
+            Assert.Empty(session.Parameters.OutputLineItemMasters);
+            Assert.False(session.HasEnded);
+        }
+    
+
         /// <summary>The finish check (172's NewQuickProject asks it): a line passes until a limitation above a data message stands on it.</summary>
         [Fact]
         public void AHardLimitationStopsTheLineFromFinishing()
