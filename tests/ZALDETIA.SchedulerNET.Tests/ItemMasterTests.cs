@@ -45,6 +45,49 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
         }
 
+        private static DataTable Table(string Columns, params object[] Values)
+        {
+            DataTable table = new DataTable();
+            foreach (string column in Columns.Split(','))
+                table.Columns.Add(column.Split(':')[0], Type.GetType("System." + column.Split(':')[1]));
+            table.Rows.Add(Values);
+            return table;
+        }
+
+        [Fact]
+        public void TagsEnteredFromTheCountsListAreSavedAsThePartsCountInStockUnits()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            data.InventoryCounts = Table("InventoryCountID:Int32,Name:String,StartDate:DateTime,EndDate:DateTime,Closed:Boolean,ExceedsTolerance:Boolean,HasUncountedParts:Boolean",
+                1, "Running", DateTime.Today, DateTime.Today, false, false, false);
+            // The part is shown in boxes of 12; the tags count 10 and 14 pieces.
+            data.CountParts = Table("InventoryCountPartID:Int32,ItemMasterID:Int32,BranchID:Int32,PartCount:Decimal,UsesTags:Boolean,DisplayUnitOfMeasureID:Int32,OnHandQuantity:Double,"
+                + "ActualTolerance:Decimal,MinTolerance:Decimal,MaxTolerance:Decimal,CountMinTolerance:Decimal,CountMaxTolerance:Decimal", 5, 7, 2, DBNull.Value, false, 12, 24.0, DBNull.Value, 0m, 0m, 0m, 0m);
+            data.CountTags = Table("ID:Int32,BranchID:Int32,SubLocationID:Int32,InventoryCountPartID:Int32,Code:String,TagCount:Decimal,DisplayUnitOfMeasureID:Int32,TagNumber:String,TagNotes:String",
+                7, 2, 0, 5, "HINGE", 10m, DBNull.Value, "T1", "");
+            data.CountTags.Rows.Add(7, 2, 0, 5, "HINGE", 14m, DBNull.Value, "T2", "");
+            data.Units = Table("UnitID:Int32,ConversionFactor:Decimal", 12, 12m);
+
+            using (Form form = new Form())
+            using (ctrlInventoryCounts control = new ctrlInventoryCounts())
+            {
+                form.Controls.Add(control);
+                control.Initialize(data, null);
+                form.Show();
+                Find<DataGridView>(control, "dgvCount").Rows[0].Selected = true;
+                MessageBoxCloser.Answer(() => control.GetType().GetMethod("tsbtnInventoryTags_Click", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                    .Invoke(control, new object[] { control, EventArgs.Empty }), dialog =>
+                    {
+                        dialog.GetType().GetMethod("butAccept_Click", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(dialog, new object[] { dialog, EventArgs.Empty });
+                        return dialog.DialogResult;
+                    });
+            }
+
+            DataRow saved = data.SavedCountParts.Rows[0];
+            Assert.Equal(24m, Convert.ToDecimal(saved["PartCount"]));
+            Assert.Equal(0m, Convert.ToDecimal(saved["ActualTolerance"]));
+        }
+
         private static InventoryTransaction Transaction(InventoryTransactionDocType Type, string Reason, double OnHand, double Available)
         {
             return new InventoryTransaction { DocumentType = Type, Reason = Reason, OnHandQuantity = OnHand, AvailableQuantity = Available, ChangedDate = DateTime.Today, Branch = "Main" };

@@ -133,6 +133,27 @@ namespace ZALDETIA.SchedulerNET.Tests
 
         public override DataTable GetInventoryCounts(bool IncludeClosed, bool IncludeConfirmed) { return InventoryCounts; }
 
+        public DataTable CountParts, CountTags, Units, SavedCountParts;
+
+        public override DataTable GetInventoryCountParts(int InventoryCountID, bool OnlyCounted) { return CountParts; }
+
+        public override DataTable GetInventoryCountPartsTags(int InventoryCountID) { return CountTags; }
+
+        public override DataTable GetUomInformationForItem(int ItemMasterID) { return Units; }
+
+        public override DataTable GetUomInformationForItems(List<int> ItemMasterIDs) { return null; }
+
+        public override DataTable GetBranches()
+        {
+            DataTable branches = new DataTable();
+            branches.Columns.Add("BranchID", typeof(int));
+            branches.Columns.Add("Name");
+            branches.Rows.Add(2, "Main");
+            return branches;
+        }
+
+        public override void SaveInventoryCount(DataRow InventoryCount, DataTable Parts, DataTable PartsTags) { SavedCountParts = Parts; }
+
         public List<ZALDETIA.InventoryManager.ITransaction> Journal = new List<ZALDETIA.InventoryManager.ITransaction>();
 
         public override List<ZALDETIA.InventoryManager.ITransaction> GetAllJournalEntries(int ItemID, int BranchID, List<int> DocTypes, System.Collections.Hashtable Filter, int PageSize,

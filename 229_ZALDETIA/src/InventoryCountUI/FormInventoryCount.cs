@@ -969,7 +969,7 @@ namespace InventoryCountUI
         /// <para>Updates <paramref name="Parts"/> so the part-pair (i.e. "Location_i") from the rows in <paramref name="PartsTags"/> are reflected.</para>
         /// <para>If <paramref name="Parts"/> does not contain a pair from <paramref name="PartsTags"/> then a new pair will be added.</para>
         /// </summary>
-        public static void UpdatePartsAfterEditTags(ref DataTable Parts, DataTable PartsTags, BaseDataAccess DataAccess, ref int PartsLocalAutoincrementValue)
+        public static void UpdatePartsAfterEditTags(ref DataTable Parts, DataTable PartsTags, BaseDataAccess DataAccess, ref int PartsLocalAutoincrementValue, bool InDisplayUnits = true)
         {
             Dictionary<DataRow, decimal> newPartCounts = new Dictionary<DataRow, decimal>();
             foreach (DataRow drTag in PartsTags.Rows)
@@ -1023,7 +1023,7 @@ namespace InventoryCountUI
                         // Default UOM in ItemLocation
                         var UOMInformationTable = DataAccess.GetUomInformationForItem(Convert.ToInt32(p["ItemMasterID"]));
                         int selectedUomID = 0;
-                        if (int.TryParse(p["DisplayUnitOfMeasureID"].ToString(), out selectedUomID))
+                        if (InDisplayUnits && int.TryParse(p["DisplayUnitOfMeasureID"].ToString(), out selectedUomID))
                         {
                             foreach (DataRow row in UOMInformationTable.Rows)
                             {
@@ -1039,6 +1039,7 @@ namespace InventoryCountUI
                         // Tag counts are summed in display units: each TagCount is divided by the
                         // factor of the part's display UOM. For example, tags of 10 and 14 with a
                         // factor of 12 give 2. ConvertUoM(true) turns this back into 24 on accept.
+                        // The counts list saves the parts as they are, so it sums stock units.
                         partCount += (Convert.ToDecimal(tagCountObj) / conversionFactor);
                     }
                     newPartCounts[p] = partCount;

@@ -275,7 +275,7 @@ namespace InventoryCountUI
 						FormInventoryCount.UpdatePartsAfterEditTags( ref tblParts, 
 							tblTags, 
 							this.m_oDataAccess,
-							ref TotalPartCount );
+							ref TotalPartCount, false );
 
 						// now check the recalc variance fields and totals
 						foreach( DataRow row2 in tblParts.Rows )
