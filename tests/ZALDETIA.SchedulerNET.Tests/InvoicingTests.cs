@@ -65,6 +65,29 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void ANewInvoiceTakesTheOrdersRemainingDiscountOffAndTaxesItsTaxableLinesAfterTheDiscount()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-7" };
+            // The lines' dealer rate (8%) is the invoice's: it taxes the 100.00 taxable less the 15.00 of the order's 20.00 discount still to bill.
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID, TotalDealerDiscount = 20m, TotalInvoicedDiscount = 5m };
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 2, QuantityShipped = 2, DealerPrice = 50, Tax3 = 8 });
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 2, Quantity = 1, QuantityShipped = 1, DealerPrice = 30, Tax3 = 8, DealerTaxExempt = true });
+
+            using (InvoiceDetails details = new InvoiceDetails())
+            {
+                details.Initialize(new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() },
+                    data, data.SchedulerConfiguration, null);
+                details.RefreshControl(order);
+
+                Assert.Equal("130", Field<TextBox>(details, "txtSubTotal").Text);
+                Assert.Equal(15.ToString("N"), Field<TextBox>(details, "txtDiscount").Text);
+                Assert.Equal(6.8.ToString("N"), Field<TextBox>(details, "txtSalesTax1").Text);
+                Assert.Equal(121.8.ToString("N"), Field<TextBox>(details, "txtTotalDue").Text);
+            }
+        }
+
+        [Fact]
         public void TheInvoiceSearchSendsThePrintedChoiceAndRefusesAShipDateRangeThatEndsBeforeItStarts()
         {
             using (InvoiceSearchControl search = new InvoiceSearchControl())

@@ -133,6 +133,18 @@ namespace ZALDETIA.SchedulerNET.Tests
 
         public override DataTable GetInventoryCounts(bool IncludeClosed, bool IncludeConfirmed) { return InventoryCounts; }
 
+        public TormeVex.Invoicing.Invoice Invoice;
+
+        public override TormeVex.Invoicing.InvoiceList GetInvoicesForSalesOrder(Guid QuoteID) { return new TormeVex.Invoicing.InvoiceList { Invoice }; }
+
+        public override TormeVex.Invoicing.Invoice GetFullInvoice(Guid InvoiceID) { return Invoice; }
+
+        public override bool ServiceOrderLineInvoiceable(TormeVex.Invoicing.LIOrder Line, TormeVex.Invoicing.Invoice Invoice) { return false; }
+
+        public override int GetNumberOfUninvoicedWorkOrders(string QuoteID) { return 0; }
+
+        public override void ClearInvoiceSummary() { }
+
         public DataTable CountParts, CountTags, Units, SavedCountParts;
 
         public override DataTable GetInventoryCountParts(int InventoryCountID, bool OnlyCounted) { return CountParts; }
