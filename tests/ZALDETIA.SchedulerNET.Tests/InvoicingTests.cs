@@ -88,6 +88,27 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void LinesWhoseSecondTaxRatesDifferAreTaxedLineByLineWhicheverComesFirst()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-8" };
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID };
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 2, QuantityShipped = 2, DealerPrice = 50, Tax3 = 8, Tax4 = 0 });
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 2, Quantity = 1, QuantityShipped = 1, DealerPrice = 30, Tax3 = 8, Tax4 = 5 });
+
+            using (InvoiceDetails details = new InvoiceDetails())
+            {
+                details.Initialize(new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() },
+                    data, data.SchedulerConfiguration, null);
+                details.RefreshControl(order);
+
+                // 5% of the second line's 30.00 only; the first line's second tax is 0%.
+                Assert.Equal(1.5.ToString("N"), Field<TextBox>(details, "txtSalesTax2").Text);
+                Assert.Equal("(VARIES)", Field<Label>(details, "lblSalesTax2").Text);
+            }
+        }
+
+        [Fact]
         public void TheInvoiceSearchSendsThePrintedChoiceAndRefusesAShipDateRangeThatEndsBeforeItStarts()
         {
             using (InvoiceSearchControl search = new InvoiceSearchControl())

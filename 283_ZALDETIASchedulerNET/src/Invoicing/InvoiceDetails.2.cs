@@ -305,9 +305,8 @@ namespace ZALDETIA.SchedulerNET.Invoicing
 
         if (m_oSchedulerConfig.UseCustomerPriceForInvoicing)
         {
-          // Tax 1 adopts a rate only from the first line item; isFirstAdded is cleared after each
-          // item. Tax 2 has no such guard, so while it is 0 it keeps taking the next item's rate.
-          // For example, Tax2 values 0, 5, 5 end at 5, not at "varies".
+          // Each tax adopts a rate only from the first line item; isFirstAdded is cleared after
+          // each item, so a first rate of 0 is kept: Tax2 values 0, 5, 5 end at "varies".
           if (fTotalTax1OnLineItems == 0 && isFirstAdded)
           {
             fTotalTax1OnLineItems = lineitem.Tax1;
@@ -322,7 +321,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             }
           }
 
-          if (fTotalTax2OnLineItems == 0)
+          if (fTotalTax2OnLineItems == 0 && isFirstAdded)
           {
             fTotalTax2OnLineItems = lineitem.Tax2;
           }
@@ -348,7 +347,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             }
           }
 
-          if (fTotalTax2OnLineItems == 0)
+          if (fTotalTax2OnLineItems == 0 && isFirstAdded)
           {
             fTotalTax2OnLineItems = lineitem.Tax4;
           }
