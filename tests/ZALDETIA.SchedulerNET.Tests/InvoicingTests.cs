@@ -109,6 +109,36 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void EditingALinesQuantityKeepsTheExtraChargesInCents()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("InvoiceExtraChargesHeader=\"Fuel\"");
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-9" };
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID };
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 3, QuantityShipped = 3, DealerPrice = 50, ExtraCharges = 2.6 });
+
+            using (Form form = new Form())
+            using (InvoiceDetails details = new InvoiceDetails())
+            {
+                form.Controls.Add(details);
+                form.Show();
+                details.Initialize(new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() },
+                    data, data.SchedulerConfiguration, null);
+                details.RefreshControl(order);
+                TextBox extra = Field<TextBox>(details, "txtExtraCharges");
+                Assert.Equal(7.8.ToString("N"), extra.Text);
+
+                ListView lines = Field<ListView>(details, "lvLineItems");
+                lines.FocusedItem = lines.Items[0];
+                MessageBoxCloser.Answer(() => details.GetType().GetMethod("EditCurrentInvoicedQuantity", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(details, null), dialog =>
+                {
+                    dialog.GetType().GetMethod("bAccept_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(dialog, new object[] { dialog, EventArgs.Empty });
+                    return DialogResult.OK;
+                });
+                Assert.Equal(7.8.ToString("N"), extra.Text);
+            }
+        }
+
+        [Fact]
         public void TheInvoiceSearchSendsThePrintedChoiceAndRefusesAShipDateRangeThatEndsBeforeItStarts()
         {
             using (InvoiceSearchControl search = new InvoiceSearchControl())

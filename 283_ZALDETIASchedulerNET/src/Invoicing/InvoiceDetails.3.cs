@@ -801,13 +801,13 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                     if (m_oSchedulerConfig.InvoiceExtraChargesHeader != "")
                     {
                         // Extra charges count only lines invoiced in this invoice. The per-unit
-                        // charge is rounded to a whole number before multiplying, so 3 units at
-                        // 2.60 add 9.00.
+                        // charge is rounded to cents before multiplying, as the line list does,
+                        // so 3 units at 2.60 add 7.80.
                         foreach (LIOrder item in (ArrayList)m_oCurrentInvoice.LineItems)
                         {
                             if (item.CurrentQuantityInvoiced > 0)
                             {
-                                fExtraCharges += item.CurrentQuantityInvoiced * Math.Round(Convert.ToDouble(item.ExtraCharges));
+                                fExtraCharges += item.CurrentQuantityInvoiced * Math.Round(Convert.ToDouble(item.ExtraCharges), 2);
                             }
                         }
                         txtExtraCharges.Text = fExtraCharges.ToString("N");
