@@ -23,7 +23,8 @@ namespace ZALDETIA.SchedulerNET
             Success,
             CONCURRENCY_ERROR,
             NEWER_INVOICE_EXISTS,
-            SaveCancelled,
+            // The credit memo screen names the conflict so (its branch shows the same message as the invoice screen's).
+            SaveCancelled = CONCURRENCY_ERROR,
         }
 
         public virtual List<SalesOrder> SearchForSalesOrders(SearchSalesOrderFilterType SearchType, string SONumber, string PONumber, string ClientID,

@@ -139,6 +139,32 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void ACreditMemoSomeoneElseChangedMeanwhileIsReloadedAndNotSummarized()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid() };
+            data.Invoice.CreditMemos.Add(new CreditMemoItem { CreditMemoID = 4, Description = "Damaged sash", Amount = 25.5 });
+            data.SaveAnswer = BaseDataAccess.SaveInvoiceResult.CONCURRENCY_ERROR;
+
+            using (Form form = new Form())
+            using (CreditInvoiceDetails details = new CreditInvoiceDetails())
+            {
+                form.Controls.Add(details);
+                form.Show();
+                details.Initialize(null, data, data.SchedulerConfiguration, null);
+                details.RefreshControl(new ClientInfo { ClientID = Guid.NewGuid() }, "SO-7", SearchClientFilterType._noSearch);
+                Field<ListView>(details, "lvAvailableCredits").Items[0].Selected = true;
+                details.GetType().GetMethod("btnAddToInvoice_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(details, new object[] { details, EventArgs.Empty });
+                Field<TextBox>(details, "txbInvoiceNumber").Text = "CM-1";
+
+                string said = MessageBoxCloser.Run(() => details.GetType().GetMethod("SaveInvoice", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(details, null));
+
+                Assert.Equal("Someone else has updated the invoice. Data will be refreshed.", said);
+                Assert.Empty(data.Writes);
+            }
+        }
+
+        [Fact]
         public void TheInvoiceSearchSendsThePrintedChoiceAndRefusesAShipDateRangeThatEndsBeforeItStarts()
         {
             using (InvoiceSearchControl search = new InvoiceSearchControl())

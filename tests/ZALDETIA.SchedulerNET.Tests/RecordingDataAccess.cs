@@ -145,6 +145,18 @@ namespace ZALDETIA.SchedulerNET.Tests
 
         public override void ClearInvoiceSummary() { }
 
+        public SaveInvoiceResult SaveAnswer;
+
+        public override TormeVex.Invoicing.Invoice CreateNewCreditInvoiceForClient(Guid ClientID, string SalesOrder) { return Invoice; }
+
+        public override bool CheckDuplicateInvoiceNumber(string InvoiceNumber) { return false; }
+
+        public override string CheckInvoiceIntegrationStatus(TormeVex.Invoicing.Invoice Invoice) { return string.Empty; }
+
+        public override void SaveInvoice(TormeVex.Invoicing.Invoice Invoice, out SaveInvoiceResult Result, bool CheckNewerInvoice) { Result = SaveAnswer; }
+
+        public override void AddInvoiceToSummary(TormeVex.Invoicing.Invoice Invoice) { Writes.Add("summary " + Invoice.InvoiceNumber); }
+
         public DataTable CountParts, CountTags, Units, SavedCountParts;
 
         public override DataTable GetInventoryCountParts(int InventoryCountID, bool OnlyCounted) { return CountParts; }
