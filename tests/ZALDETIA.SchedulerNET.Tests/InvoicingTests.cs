@@ -165,6 +165,27 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void TheLastInvoiceTaxesOnlyTheTaxableSetupChargesItBills()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-10" };
+            // The invoice bills the whole order: its line and a 100.00 setup charge that is not taxable.
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID, TotalSetupCharges = 100 };
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 2, QuantityShipped = 2, DealerPrice = 50, Tax3 = 8 });
+            data.Invoice.SetupCharges.Add(new TormeVex.SetupCharge { SetupChargeID = Guid.NewGuid(), AppliedToInvoice = true, Quantity = 1, DealerPrice = 100, Tax3 = 8, DealerTaxable = TaxCalculationTypes.None });
+
+            using (InvoiceDetails details = new InvoiceDetails())
+            {
+                details.Initialize(new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() },
+                    data, data.SchedulerConfiguration, null);
+                details.RefreshControl(order);
+
+                Assert.Equal(100.ToString("N"), Field<TextBox>(details, "txtSetupCharges").Text);
+                Assert.Equal(8.ToString("N"), Field<TextBox>(details, "txtSalesTax1").Text);
+            }
+        }
+
+        [Fact]
         public void TheInvoiceSearchSendsThePrintedChoiceAndRefusesAShipDateRangeThatEndsBeforeItStarts()
         {
             using (InvoiceSearchControl search = new InvoiceSearchControl())

@@ -399,9 +399,9 @@ namespace ZALDETIA.SchedulerNET.Invoicing
       {
         if (m_oCurrentInvoice.SetupCharges != null && m_oCurrentInvoice.SetupCharges.Count > 0)
         {
-          // The last invoice bills whatever setup charges remain, ignoring TaxableOnly, the
-          // proportion and the per-charge flags.
-          if (m_bIsLastInvoice)
+          // The last invoice bills whatever setup charges remain, ignoring the proportion and
+          // the per-charge flags; their taxable part is counted from the flags below.
+          if (m_bIsLastInvoice && !TaxableOnly)
           {
             return m_oCurrentInvoice.TotalSetupCharges - m_oCurrentInvoice.InvoicedSetupCharges;
           }
