@@ -186,6 +186,26 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void APartialInvoiceAtCustomerPricesTakesItsShareOfTheCustomerDiscount()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("UseCustomerPriceForInvoicing=\"true\" AllowNewInvoiceCalculatedProportionally=\"true\"");
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-11" };
+            // One of the two units has shipped: the invoice bills half the order and half its 20.00 discount.
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID, TotalCustomerDiscount = 20m };
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 2, QuantityShipped = 1, CustomerPrice = 50 });
+
+            using (InvoiceDetails details = new InvoiceDetails())
+            {
+                details.Initialize(new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() },
+                    data, data.SchedulerConfiguration, null);
+                details.RefreshControl(order);
+
+                Assert.Equal(10.ToString("N"), Field<TextBox>(details, "txtDiscount").Text);
+                Assert.Equal(40.ToString("N"), Field<TextBox>(details, "txtTotalDue").Text);
+            }
+        }
+
+        [Fact]
         public void TheInvoiceSearchSendsThePrintedChoiceAndRefusesAShipDateRangeThatEndsBeforeItStarts()
         {
             using (InvoiceSearchControl search = new InvoiceSearchControl())

@@ -82,7 +82,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             {
                 if (m_oSchedulerConfig.UseCustomerPriceForInvoicing)
                 {
-                    fDiscount = m_oCurrentInvoice.TotalCustomerDiscount;
+                    fDiscount = fDealerDiscount = m_oCurrentInvoice.TotalCustomerDiscount;
                 }
                 else
                 {
@@ -93,9 +93,9 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                 {
                     if (false == m_bIsLastInvoice)
                     {
-                        // For a non-final partial invoice the discount is the dealer discount
-                        // scaled by m_fProportion. For example, a dealer discount of 100.00 with a
-                        // proportion of 0.4 gives 40.00.
+                        // For a non-final partial invoice the discount is the order's (dealer or
+                        // customer) discount scaled by m_fProportion. For example, a discount of
+                        // 100.00 with a proportion of 0.4 gives 40.00.
                         fDiscount = (decimal)((double)fDealerDiscount * m_fProportion);
                         // The cap stops the discounts invoiced so far, plus this one, from going
                         // past the order's dealer discount. For example, with 70.00 already
