@@ -225,15 +225,15 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>
-        /// The first failing check sets m_sErrorMessage and wins. Rows that already have an ID and
-        /// are not flagged deleted skip the field checks; new rows and flagged rows go through them
-        /// all. Convert.ToBoolean throws on DBNull, so IsDeleted must be set on every row, which
+        /// The first failing check sets m_sErrorMessage and wins. Stored rows flagged deleted skip
+        /// the field checks, as the landed cost templates' deleted rows do, so an incomplete
+        /// template can still be removed; every other row goes through them all. Convert.ToBoolean throws on DBNull, so IsDeleted must be set on every row, which
         /// tsbAdd_Click does.
         /// </summary>
         private bool ValidTemplate(DataRow Row)
         {
             bool Valid = true;
-            if (!Convert.ToBoolean(Row["IsDeleted"]) && Row["VendorDiscountTemplateID"] != DBNull.Value && (Row["VendorDiscountTemplateID"].ToString() != string.Empty))
+            if (Convert.ToBoolean(Row["IsDeleted"]) && Row["VendorDiscountTemplateID"] != DBNull.Value && (Row["VendorDiscountTemplateID"].ToString() != string.Empty))
             {
                 Valid = true;
             }

@@ -145,6 +145,17 @@ namespace ZALDETIA.SchedulerNET.Tests
 
         public override void ClearInvoiceSummary() { }
 
+        public DataTable DiscountTemplates;
+
+        public override DataTable GetVendorDiscountTemplates() { return DiscountTemplates; }
+
+        public override void SaveVendorDiscountTemplates(DataTable Templates)
+        {
+            foreach (DataRow row in Templates.Rows)
+                if (row.RowState != DataRowState.Unchanged)
+                    Writes.Add("template " + row["Name"] + (Convert.ToBoolean(row["IsDeleted"]) ? " deleted" : ""));
+        }
+
         public SaveInvoiceResult SaveAnswer;
 
         public override TormeVex.Invoicing.Invoice CreateNewCreditInvoiceForClient(Guid ClientID, string SalesOrder) { return Invoice; }

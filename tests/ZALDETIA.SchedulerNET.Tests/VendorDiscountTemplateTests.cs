@@ -1,0 +1,40 @@
+using System;
+using System.Data;
+using System.Windows.Forms;
+using Xunit;
+
+namespace ZALDETIA.SchedulerNET.Tests
+{
+    public class VendorDiscountTemplateTests
+    {
+        [Fact]
+        public void AStoredTemplateIsCheckedWhenEditedAndSavedWithoutChecksWhenDeleted()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            data.DiscountTemplates = new DataTable();
+            foreach (string column in new[] { "VendorDiscountTemplateID:Int32", "Name:String", "Description:String", "DiscountType:Byte", "Amount:Decimal", "RateType:Byte",
+                "PartInstructionForRateType:String", "DiscountOrder:Int32", "EffectiveDate:DateTime", "ExpirationDate:DateTime", "AlwaysApply:Boolean", "CalculateAcrossShipment:Boolean", "IsDeleted:Boolean" })
+                data.DiscountTemplates.Columns.Add(column.Split(':')[0], Type.GetType("System." + column.Split(':')[1]));
+            data.DiscountTemplates.Rows.Add(1, "Volume", "Volume discount", (byte)VendorDiscountType.Auto, 2m, (byte)VendorDiscountRateType.Auto, null, 1, null, null, false, false, false);
+            // Stored without the amount an Auto template needs.
+            data.DiscountTemplates.Rows.Add(2, "Old", "Old discount", (byte)VendorDiscountType.Auto, null, (byte)VendorDiscountRateType.Auto, null, 2, null, null, false, false, false);
+            data.DiscountTemplates.AcceptChanges();
+
+            using (FormVendorDiscountTemplates form = new FormVendorDiscountTemplates())
+            {
+                form.Initialize(data, null);
+                form.Show();
+                Button save = (Button)form.Controls.Find("btnSave", true)[0];
+
+                data.DiscountTemplates.Rows[1]["IsDeleted"] = true;
+                Assert.Null(MessageBoxCloser.Run(save.PerformClick));
+                Assert.Equal(new[] { "template Old deleted" }, data.Writes);
+
+                data.Writes.Clear();
+                data.DiscountTemplates.Rows[0]["Name"] = "";
+                Assert.Equal("Please enter a name for each template.", MessageBoxCloser.Run(save.PerformClick));
+                Assert.Empty(data.Writes);
+            }
+        }
+    }
+}
