@@ -339,7 +339,7 @@ namespace ZALDETIA.SchedulerNET
 					//range max must be greater than range min
 					if (dr["RangeMax"] != DBNull.Value && dr["RangeMin"] != DBNull.Value)
 					{
-						if (Convert.ToInt32(dr["RangeMax"]) < Convert.ToInt32(dr["RangeMin"]))
+						if (Convert.ToDecimal(dr["RangeMax"]) < Convert.ToDecimal(dr["RangeMin"]))
 						{
 							bValid = false;
 							m_sErrorMessage = "Range Max cannot be less than range Min.";

@@ -5,7 +5,7 @@ using Xunit;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {
-    public class VendorDiscountTemplateTests
+    public class PurchasingTemplateTests
     {
         [Fact]
         public void AStoredTemplateIsCheckedWhenEditedAndSavedWithoutChecksWhenDeleted()
@@ -35,6 +35,21 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal("Please enter a name for each template.", MessageBoxCloser.Run(save.PerformClick));
                 Assert.Empty(data.Writes);
             }
+        }
+
+        [Fact]
+        public void ALandedCostRangeFilterWhoseMaximumIsBelowItsMinimumIsRefusedEvenWithinOneUnit()
+        {
+            DataTable filters = new DataTable();
+            foreach (string column in new[] { "FilterType", "RangeFilterMethod" })
+                filters.Columns.Add(column, typeof(int));
+            filters.Columns.Add("Name");
+            filters.Columns.Add("RangeMin", typeof(decimal));
+            filters.Columns.Add("RangeMax", typeof(decimal));
+            DataRow range = filters.Rows.Add((int)LandedCostFilterType.Range, (int)LandedCostRangeFilterMethod.BaseCost, "Small parts", 10.45m, 10.40m);
+
+            using (FormLandedCostTemplateFilters form = new FormLandedCostTemplateFilters())
+                Assert.False((bool)form.GetType().GetMethod("ValidRow", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(form, new object[] { range }));
         }
     }
 }
