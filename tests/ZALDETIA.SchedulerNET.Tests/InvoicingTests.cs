@@ -65,7 +65,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
-        public void ANewInvoiceTakesTheOrdersRemainingDiscountOffAndTaxesItsTaxableLinesAfterTheDiscount()
+        public void ANewInvoiceTakesTheOrdersRemainingDiscountOffAndTaxesItsTaxableLinesAfterTheDiscountAlsoOnceItsSetupChargesAreConfirmed()
         {
             RecordingDataAccess data = RecordingDataAccess.Configured("");
             SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-7" };
@@ -82,6 +82,12 @@ namespace ZALDETIA.SchedulerNET.Tests
 
                 Assert.Equal("130", Field<TextBox>(details, "txtSubTotal").Text);
                 Assert.Equal(15.ToString("N"), Field<TextBox>(details, "txtDiscount").Text);
+                Assert.Equal(6.8.ToString("N"), Field<TextBox>(details, "txtSalesTax1").Text);
+                Assert.Equal(121.8.ToString("N"), Field<TextBox>(details, "txtTotalDue").Text);
+
+                // Confirming the setup charges unchanged recalculates the same taxes.
+                MessageBoxCloser.Answer(() => details.GetType().GetMethod("btnSetupCharges_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(details, new object[] { details, EventArgs.Empty }),
+                    dialog => DialogResult.OK);
                 Assert.Equal(6.8.ToString("N"), Field<TextBox>(details, "txtSalesTax1").Text);
                 Assert.Equal(121.8.ToString("N"), Field<TextBox>(details, "txtTotalDue").Text);
             }

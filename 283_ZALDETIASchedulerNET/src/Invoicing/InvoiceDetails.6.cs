@@ -105,10 +105,11 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                         double fDealerTax1 = 0;
                         double fDealerTax2 = 0;
 
-                        // The line-item taxes are the default. An overridden tax replaces them
-                        // only when neither customer pricing nor line-item tax invoicing is
-                        // configured.
-                        CalculateLineItemTaxes(out fDealerTax1, out fDealerTax2);
+                        // The taxes are recalculated as when the invoice is loaded (the taxable
+                        // lines and setup charges less the discount, line by line only when the
+                        // rates vary). An overridden tax replaces them only when neither customer
+                        // pricing nor line-item tax invoicing is configured.
+                        CalculateLineItemTaxes(CalculateSubTotal(false), CalculateSetupChargesTotal(true), Convert.ToDouble(txtDiscount.Text), out fDealerTax1, out fDealerTax2);
                         if (!m_oSchedulerConfig.UseCustomerPriceForInvoicing && !m_oSchedulerConfig.InvoiceSalesTaxFromLineItemTax)
                         {
                             double fTotalCost;
