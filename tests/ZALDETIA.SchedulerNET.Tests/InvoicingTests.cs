@@ -212,6 +212,29 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void ConfirmingTheSetupChargesBillsEachChargeByItsQuantity()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-12" };
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID, TotalSetupCharges = 100 };
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 1, QuantityShipped = 1, DealerPrice = 50 });
+            data.Invoice.SetupCharges.Add(new TormeVex.SetupCharge { SetupChargeID = Guid.NewGuid(), AppliedToInvoice = true, Quantity = 2, DealerPrice = 50 });
+
+            using (InvoiceDetails details = new InvoiceDetails())
+            {
+                details.Initialize(new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() },
+                    data, data.SchedulerConfiguration, null);
+                details.RefreshControl(order);
+                Assert.Equal(100.ToString("N"), Field<TextBox>(details, "txtSetupCharges").Text);
+
+                MessageBoxCloser.Answer(() => details.GetType().GetMethod("btnSetupCharges_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(details, new object[] { details, EventArgs.Empty }),
+                    dialog => DialogResult.OK);
+                Assert.Equal(100.ToString("N"), Field<TextBox>(details, "txtSetupCharges").Text);
+                Assert.Equal(100.ToString("N"), Field<TextBox>(details, "txtSOSetupCharges").Text);
+            }
+        }
+
+        [Fact]
         public void TheInvoiceSearchSendsThePrintedChoiceAndRefusesAShipDateRangeThatEndsBeforeItStarts()
         {
             using (InvoiceSearchControl search = new InvoiceSearchControl())

@@ -61,14 +61,14 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                     if (!m_oCurrentInvoice.HasBeenSaved)
                     {
                         // fMainSetupCharges sums only charges marked AppliedToInvoice, while the
-                        // line-item total sums every charge.
+                        // line-item total sums every charge, each its quantity times its price.
                         double fTotalSetupChargeFromLineItem = 0, fMainSetupCharges = 0;
 
                         foreach (SetupCharge oSetupCharge in m_oCurrentInvoice.SetupCharges)
                         {
                             if (oSetupCharge.AppliedToInvoice)
-                                fMainSetupCharges += oSetupCharge.DealerPrice;
-                            fTotalSetupChargeFromLineItem += oSetupCharge.DealerPrice;
+                                fMainSetupCharges += oSetupCharge.Quantity * oSetupCharge.DealerPrice;
+                            fTotalSetupChargeFromLineItem += oSetupCharge.Quantity * oSetupCharge.DealerPrice;
                         }
 
                         m_oCurrentInvoice.TotalSetupCharges = fTotalSetupChargeFromLineItem;
