@@ -145,6 +145,38 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void ALineEditedToPartOfItsQuantityShowsTheExtendedPriceOfThatPartAsTheListDoes()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-13" };
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID };
+            LIOrder line = Line(ConfiguratorTypes.WindowAndDoor, 0, 5, 3);
+            line.DealerPrice = 10;
+            data.Invoice.LineItems.Add(line);
+
+            using (Form form = new Form())
+            using (InvoiceDetails details = new InvoiceDetails())
+            {
+                form.Controls.Add(details);
+                form.Show();
+                details.Initialize(new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() },
+                    data, data.SchedulerConfiguration, null);
+                details.RefreshControl(order);
+                ListView lines = Field<ListView>(details, "lvLineItems");
+                Assert.Equal(120.ToString("N"), lines.Items[0].SubItems[8].Text);
+
+                lines.FocusedItem = lines.Items[0];
+                MessageBoxCloser.Answer(() => details.GetType().GetMethod("EditCurrentInvoicedQuantity", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(details, null), dialog =>
+                {
+                    Field<ComboBox>(dialog, "cbCurrentQuantityInvoiced").SelectedItem = 5.0;
+                    dialog.GetType().GetMethod("bAccept_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(dialog, new object[] { dialog, EventArgs.Empty });
+                    return DialogResult.OK;
+                });
+                Assert.Equal(50.ToString("N"), lines.Items[0].SubItems[8].Text);
+            }
+        }
+
+        [Fact]
         public void ACreditMemoSomeoneElseChangedMeanwhileIsReloadedAndNotSummarized()
         {
             RecordingDataAccess data = RecordingDataAccess.Configured("");

@@ -666,7 +666,8 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                     #region C#12673 - Invoice total is calculate wrongly for Return Orders With Unbalance Quantity
                     // Return lines show the return price rather than the dealer extended price. In
                     // customer-price mode both are replaced by the customer extended price.
-                    string extPrice = updatedOrder.DealerExtendedPrice.ToString("N");
+                    // As in the line list, a part of the line shows the extended price of that part.
+                    string extPrice = (updatedOrder.Quantity != updatedOrder.CurrentQuantityInvoiced ? updatedOrder.CurrentQuantityInvoiced * updatedOrder.DealerPrice : updatedOrder.DealerExtendedPrice).ToString("N");
                     if (updatedOrder.IsReturn)
                     {
                         //12673
@@ -678,7 +679,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                     if (m_oSchedulerConfig.UseCustomerPriceForInvoicing)
                     {
                         unitPrice = updatedOrder.CustomerPrice.ToString("N");
-                        extPrice = updatedOrder.CustomerExtendedPrice.ToString("N");
+                        extPrice = (updatedOrder.Quantity != updatedOrder.CurrentQuantityInvoiced ? updatedOrder.CurrentQuantityInvoiced * updatedOrder.CustomerPrice : updatedOrder.CustomerExtendedPrice).ToString("N");
                         taxExempt = updatedOrder.IsCustomerTaxExempt ? "Yes" : "No";
                     }
 
