@@ -227,7 +227,8 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>
         /// The first failing check sets m_sErrorMessage and wins. Stored rows flagged deleted skip
         /// the field checks, as the landed cost templates' deleted rows do, so an incomplete
-        /// template can still be removed; every other row goes through them all. Convert.ToBoolean throws on DBNull, so IsDeleted must be set on every row, which
+        /// template can still be removed; every other row goes through them all.
+        /// Convert.ToBoolean throws on DBNull, so IsDeleted must be set on every row, which
         /// tsbAdd_Click does.
         /// </summary>
         private bool ValidTemplate(DataRow Row)
