@@ -65,6 +65,208 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void ANewInvoiceTakesTheOrdersRemainingDiscountOffAndTaxesItsTaxableLinesAfterTheDiscountAlsoOnceItsSetupChargesAreConfirmed()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-7" };
+            // The lines' dealer rate (8%) is the invoice's: it taxes the 100.00 taxable less the 15.00 of the order's 20.00 discount still to bill.
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID, TotalDealerDiscount = 20m, TotalInvoicedDiscount = 5m };
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 2, QuantityShipped = 2, DealerPrice = 50, Tax3 = 8 });
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 2, Quantity = 1, QuantityShipped = 1, DealerPrice = 30, Tax3 = 8, DealerTaxExempt = true });
+
+            using (InvoiceDetails details = new InvoiceDetails())
+            {
+                details.Initialize(new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() },
+                    data, data.SchedulerConfiguration, null);
+                details.RefreshControl(order);
+
+                Assert.Equal("130", Field<TextBox>(details, "txtSubTotal").Text);
+                Assert.Equal(15.ToString("N"), Field<TextBox>(details, "txtDiscount").Text);
+                Assert.Equal(6.8.ToString("N"), Field<TextBox>(details, "txtSalesTax1").Text);
+                Assert.Equal(121.8.ToString("N"), Field<TextBox>(details, "txtTotalDue").Text);
+
+                // Confirming the setup charges unchanged recalculates the same taxes.
+                MessageBoxCloser.Answer(() => details.GetType().GetMethod("btnSetupCharges_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(details, new object[] { details, EventArgs.Empty }),
+                    dialog => DialogResult.OK);
+                Assert.Equal(6.8.ToString("N"), Field<TextBox>(details, "txtSalesTax1").Text);
+                Assert.Equal(121.8.ToString("N"), Field<TextBox>(details, "txtTotalDue").Text);
+            }
+        }
+
+        [Fact]
+        public void LinesWhoseSecondTaxRatesDifferAreTaxedLineByLineWhicheverComesFirst()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-8" };
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID };
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 2, QuantityShipped = 2, DealerPrice = 50, Tax3 = 8, Tax4 = 0 });
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 2, Quantity = 1, QuantityShipped = 1, DealerPrice = 30, Tax3 = 8, Tax4 = 5 });
+
+            using (InvoiceDetails details = new InvoiceDetails())
+            {
+                details.Initialize(new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() },
+                    data, data.SchedulerConfiguration, null);
+                details.RefreshControl(order);
+
+                // 5% of the second line's 30.00 only; the first line's second tax is 0%.
+                Assert.Equal(1.5.ToString("N"), Field<TextBox>(details, "txtSalesTax2").Text);
+                Assert.Equal("(VARIES)", Field<Label>(details, "lblSalesTax2").Text);
+            }
+        }
+
+        [Fact]
+        public void EditingALinesQuantityKeepsTheExtraChargesInCents()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("InvoiceExtraChargesHeader=\"Fuel\"");
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-9" };
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID };
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 3, QuantityShipped = 3, DealerPrice = 50, ExtraCharges = 2.6 });
+
+            using (Form form = new Form())
+            using (InvoiceDetails details = new InvoiceDetails())
+            {
+                form.Controls.Add(details);
+                form.Show();
+                details.Initialize(new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() },
+                    data, data.SchedulerConfiguration, null);
+                details.RefreshControl(order);
+                TextBox extra = Field<TextBox>(details, "txtExtraCharges");
+                Assert.Equal(7.8.ToString("N"), extra.Text);
+
+                ListView lines = Field<ListView>(details, "lvLineItems");
+                lines.FocusedItem = lines.Items[0];
+                MessageBoxCloser.Answer(() => details.GetType().GetMethod("EditCurrentInvoicedQuantity", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(details, null), dialog =>
+                {
+                    dialog.GetType().GetMethod("bAccept_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(dialog, new object[] { dialog, EventArgs.Empty });
+                    return DialogResult.OK;
+                });
+                Assert.Equal(7.8.ToString("N"), extra.Text);
+            }
+        }
+
+        [Fact]
+        public void ALineEditedToPartOfItsQuantityShowsTheExtendedPriceOfThatPartAsTheListDoes()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-13" };
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID };
+            LIOrder line = Line(ConfiguratorTypes.WindowAndDoor, 0, 5, 3);
+            line.DealerPrice = 10;
+            data.Invoice.LineItems.Add(line);
+
+            using (Form form = new Form())
+            using (InvoiceDetails details = new InvoiceDetails())
+            {
+                form.Controls.Add(details);
+                form.Show();
+                details.Initialize(new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() },
+                    data, data.SchedulerConfiguration, null);
+                details.RefreshControl(order);
+                ListView lines = Field<ListView>(details, "lvLineItems");
+                Assert.Equal(120.ToString("N"), lines.Items[0].SubItems[8].Text);
+
+                lines.FocusedItem = lines.Items[0];
+                MessageBoxCloser.Answer(() => details.GetType().GetMethod("EditCurrentInvoicedQuantity", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(details, null), dialog =>
+                {
+                    Field<ComboBox>(dialog, "cbCurrentQuantityInvoiced").SelectedItem = 5.0;
+                    dialog.GetType().GetMethod("bAccept_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(dialog, new object[] { dialog, EventArgs.Empty });
+                    return DialogResult.OK;
+                });
+                Assert.Equal(50.ToString("N"), lines.Items[0].SubItems[8].Text);
+            }
+        }
+
+        [Fact]
+        public void ACreditMemoSomeoneElseChangedMeanwhileIsReloadedAndNotSummarized()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid() };
+            data.Invoice.CreditMemos.Add(new CreditMemoItem { CreditMemoID = 4, Description = "Damaged sash", Amount = 25.5 });
+            data.SaveAnswer = BaseDataAccess.SaveInvoiceResult.CONCURRENCY_ERROR;
+
+            using (Form form = new Form())
+            using (CreditInvoiceDetails details = new CreditInvoiceDetails())
+            {
+                form.Controls.Add(details);
+                form.Show();
+                details.Initialize(null, data, data.SchedulerConfiguration, null);
+                details.RefreshControl(new ClientInfo { ClientID = Guid.NewGuid() }, "SO-7", SearchClientFilterType._noSearch);
+                Field<ListView>(details, "lvAvailableCredits").Items[0].Selected = true;
+                details.GetType().GetMethod("btnAddToInvoice_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(details, new object[] { details, EventArgs.Empty });
+                Field<TextBox>(details, "txbInvoiceNumber").Text = "CM-1";
+
+                string said = MessageBoxCloser.Run(() => details.GetType().GetMethod("SaveInvoice", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(details, null));
+
+                Assert.Equal("Someone else has updated the invoice. Data will be refreshed.", said);
+                Assert.Empty(data.Writes);
+            }
+        }
+
+        [Fact]
+        public void TheLastInvoiceTaxesOnlyTheTaxableSetupChargesItBills()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-10" };
+            // The invoice bills the whole order: its line and a 100.00 setup charge that is not taxable.
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID, TotalSetupCharges = 100 };
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 2, QuantityShipped = 2, DealerPrice = 50, Tax3 = 8 });
+            data.Invoice.SetupCharges.Add(new TormeVex.SetupCharge { SetupChargeID = Guid.NewGuid(), AppliedToInvoice = true, Quantity = 1, DealerPrice = 100, Tax3 = 8, DealerTaxable = TaxCalculationTypes.None });
+
+            using (InvoiceDetails details = new InvoiceDetails())
+            {
+                details.Initialize(new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() },
+                    data, data.SchedulerConfiguration, null);
+                details.RefreshControl(order);
+
+                Assert.Equal(100.ToString("N"), Field<TextBox>(details, "txtSetupCharges").Text);
+                Assert.Equal(8.ToString("N"), Field<TextBox>(details, "txtSalesTax1").Text);
+            }
+        }
+
+        [Fact]
+        public void APartialInvoiceAtCustomerPricesTakesItsShareOfTheCustomerDiscount()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("UseCustomerPriceForInvoicing=\"true\" AllowNewInvoiceCalculatedProportionally=\"true\"");
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-11" };
+            // One of the two units has shipped: the invoice bills half the order and half its 20.00 discount.
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID, TotalCustomerDiscount = 20m };
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 2, QuantityShipped = 1, CustomerPrice = 50 });
+
+            using (InvoiceDetails details = new InvoiceDetails())
+            {
+                details.Initialize(new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() },
+                    data, data.SchedulerConfiguration, null);
+                details.RefreshControl(order);
+
+                Assert.Equal(10.ToString("N"), Field<TextBox>(details, "txtDiscount").Text);
+                Assert.Equal(40.ToString("N"), Field<TextBox>(details, "txtTotalDue").Text);
+            }
+        }
+
+        [Fact]
+        public void ConfirmingTheSetupChargesBillsEachChargeByItsQuantity()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            SalesOrder order = new SalesOrder { QuoteID = Guid.NewGuid(), SalesOrderNumber = "SO-12" };
+            data.Invoice = new Invoice { InvoiceID = Guid.NewGuid(), QuoteID = order.QuoteID, TotalSetupCharges = 100 };
+            data.Invoice.LineItems.Add(new LIOrder { LineItemMasterNumber = 1, LineNumber = 1, Quantity = 1, QuantityShipped = 1, DealerPrice = 50 });
+            data.Invoice.SetupCharges.Add(new TormeVex.SetupCharge { SetupChargeID = Guid.NewGuid(), AppliedToInvoice = true, Quantity = 2, DealerPrice = 50 });
+
+            using (InvoiceDetails details = new InvoiceDetails())
+            {
+                details.Initialize(new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() },
+                    data, data.SchedulerConfiguration, null);
+                details.RefreshControl(order);
+                Assert.Equal(100.ToString("N"), Field<TextBox>(details, "txtSetupCharges").Text);
+
+                MessageBoxCloser.Answer(() => details.GetType().GetMethod("btnSetupCharges_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(details, new object[] { details, EventArgs.Empty }),
+                    dialog => DialogResult.OK);
+                Assert.Equal(100.ToString("N"), Field<TextBox>(details, "txtSetupCharges").Text);
+                Assert.Equal(100.ToString("N"), Field<TextBox>(details, "txtSOSetupCharges").Text);
+            }
+        }
+
+        [Fact]
         public void TheInvoiceSearchSendsThePrintedChoiceAndRefusesAShipDateRangeThatEndsBeforeItStarts()
         {
             using (InvoiceSearchControl search = new InvoiceSearchControl())

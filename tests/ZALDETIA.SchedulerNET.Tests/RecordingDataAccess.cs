@@ -133,6 +133,62 @@ namespace ZALDETIA.SchedulerNET.Tests
 
         public override DataTable GetInventoryCounts(bool IncludeClosed, bool IncludeConfirmed) { return InventoryCounts; }
 
+        public TormeVex.Invoicing.Invoice Invoice;
+
+        public override TormeVex.Invoicing.InvoiceList GetInvoicesForSalesOrder(Guid QuoteID) { return new TormeVex.Invoicing.InvoiceList { Invoice }; }
+
+        public override TormeVex.Invoicing.Invoice GetFullInvoice(Guid InvoiceID) { return Invoice; }
+
+        public override bool ServiceOrderLineInvoiceable(TormeVex.Invoicing.LIOrder Line, TormeVex.Invoicing.Invoice Invoice) { return false; }
+
+        public override int GetNumberOfUninvoicedWorkOrders(string QuoteID) { return 0; }
+
+        public override void ClearInvoiceSummary() { }
+
+        public DataTable DiscountTemplates;
+
+        public override DataTable GetVendorDiscountTemplates() { return DiscountTemplates; }
+
+        public override void SaveVendorDiscountTemplates(DataTable Templates)
+        {
+            foreach (DataRow row in Templates.Rows)
+                if (row.RowState != DataRowState.Unchanged)
+                    Writes.Add("template " + row["Name"] + (Convert.ToBoolean(row["IsDeleted"]) ? " deleted" : ""));
+        }
+
+        public SaveInvoiceResult SaveAnswer;
+
+        public override TormeVex.Invoicing.Invoice CreateNewCreditInvoiceForClient(Guid ClientID, string SalesOrder) { return Invoice; }
+
+        public override bool CheckDuplicateInvoiceNumber(string InvoiceNumber) { return false; }
+
+        public override string CheckInvoiceIntegrationStatus(TormeVex.Invoicing.Invoice Invoice) { return string.Empty; }
+
+        public override void SaveInvoice(TormeVex.Invoicing.Invoice Invoice, out SaveInvoiceResult Result, bool CheckNewerInvoice) { Result = SaveAnswer; }
+
+        public override void AddInvoiceToSummary(TormeVex.Invoicing.Invoice Invoice) { Writes.Add("summary " + Invoice.InvoiceNumber); }
+
+        public DataTable CountParts, CountTags, Units, SavedCountParts;
+
+        public override DataTable GetInventoryCountParts(int InventoryCountID, bool OnlyCounted) { return CountParts; }
+
+        public override DataTable GetInventoryCountPartsTags(int InventoryCountID) { return CountTags; }
+
+        public override DataTable GetUomInformationForItem(int ItemMasterID) { return Units; }
+
+        public override DataTable GetUomInformationForItems(List<int> ItemMasterIDs) { return null; }
+
+        public override DataTable GetBranches()
+        {
+            DataTable branches = new DataTable();
+            branches.Columns.Add("BranchID", typeof(int));
+            branches.Columns.Add("Name");
+            branches.Rows.Add(2, "Main");
+            return branches;
+        }
+
+        public override void SaveInventoryCount(DataRow InventoryCount, DataTable Parts, DataTable PartsTags) { SavedCountParts = Parts; }
+
         public List<ZALDETIA.InventoryManager.ITransaction> Journal = new List<ZALDETIA.InventoryManager.ITransaction>();
 
         public override List<ZALDETIA.InventoryManager.ITransaction> GetAllJournalEntries(int ItemID, int BranchID, List<int> DocTypes, System.Collections.Hashtable Filter, int PageSize,

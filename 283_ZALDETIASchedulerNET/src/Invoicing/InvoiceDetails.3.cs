@@ -82,7 +82,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             {
                 if (m_oSchedulerConfig.UseCustomerPriceForInvoicing)
                 {
-                    fDiscount = m_oCurrentInvoice.TotalCustomerDiscount;
+                    fDiscount = fDealerDiscount = m_oCurrentInvoice.TotalCustomerDiscount;
                 }
                 else
                 {
@@ -93,9 +93,9 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                 {
                     if (false == m_bIsLastInvoice)
                     {
-                        // For a non-final partial invoice the discount is the dealer discount
-                        // scaled by m_fProportion. For example, a dealer discount of 100.00 with a
-                        // proportion of 0.4 gives 40.00.
+                        // For a non-final partial invoice the discount is the order's (dealer or
+                        // customer) discount scaled by m_fProportion. For example, a discount of
+                        // 100.00 with a proportion of 0.4 gives 40.00.
                         fDiscount = (decimal)((double)fDealerDiscount * m_fProportion);
                         // The cap stops the discounts invoiced so far, plus this one, from going
                         // past the order's dealer discount. For example, with 70.00 already
@@ -666,7 +666,8 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                     #region C#12673 - Invoice total is calculate wrongly for Return Orders With Unbalance Quantity
                     // Return lines show the return price rather than the dealer extended price. In
                     // customer-price mode both are replaced by the customer extended price.
-                    string extPrice = updatedOrder.DealerExtendedPrice.ToString("N");
+                    // As in the line list, a part of the line shows the extended price of that part.
+                    string extPrice = (updatedOrder.Quantity != updatedOrder.CurrentQuantityInvoiced ? updatedOrder.CurrentQuantityInvoiced * updatedOrder.DealerPrice : updatedOrder.DealerExtendedPrice).ToString("N");
                     if (updatedOrder.IsReturn)
                     {
                         //12673
@@ -678,7 +679,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                     if (m_oSchedulerConfig.UseCustomerPriceForInvoicing)
                     {
                         unitPrice = updatedOrder.CustomerPrice.ToString("N");
-                        extPrice = updatedOrder.CustomerExtendedPrice.ToString("N");
+                        extPrice = (updatedOrder.Quantity != updatedOrder.CurrentQuantityInvoiced ? updatedOrder.CurrentQuantityInvoiced * updatedOrder.CustomerPrice : updatedOrder.CustomerExtendedPrice).ToString("N");
                         taxExempt = updatedOrder.IsCustomerTaxExempt ? "Yes" : "No";
                     }
 
@@ -801,13 +802,13 @@ namespace ZALDETIA.SchedulerNET.Invoicing
                     if (m_oSchedulerConfig.InvoiceExtraChargesHeader != "")
                     {
                         // Extra charges count only lines invoiced in this invoice. The per-unit
-                        // charge is rounded to a whole number before multiplying, so 3 units at
-                        // 2.60 add 9.00.
+                        // charge is rounded to cents before multiplying, as the line list does,
+                        // so 3 units at 2.60 add 7.80.
                         foreach (LIOrder item in (ArrayList)m_oCurrentInvoice.LineItems)
                         {
                             if (item.CurrentQuantityInvoiced > 0)
                             {
-                                fExtraCharges += item.CurrentQuantityInvoiced * Math.Round(Convert.ToDouble(item.ExtraCharges));
+                                fExtraCharges += item.CurrentQuantityInvoiced * Math.Round(Convert.ToDouble(item.ExtraCharges), 2);
                             }
                         }
                         txtExtraCharges.Text = fExtraCharges.ToString("N");
