@@ -246,7 +246,7 @@ Partial Public Class BillOfMaterials_Wrapping
         strModel = GetQuestionCurrentBackEndValue(oW, "Unit", "Model", True, "")
         strProfileWithoutPrefix = GetQuestionCurrentBackEndValue(oW, "Unit", "Clad Profile", True, "") 'e.g.: 706 for Ultra
         strFrameType = GetQuestionCurrentBackEndValue(oW, "Unit", "Frame Type", True, "")
-        strFrameThickness = GetQuestionCurrentBackEndValue(oW, "Unit", "Frame Thickness ", True, "")
+        strFrameThickness = GetQuestionCurrentBackEndValue(oW, "Unit", "Frame Thickness", True, "")
         strOperation = GetQuestionCurrentBackEndValue(oW, "Unit", "Operation", True, "")
         strLeafSideliteOperation = GetQuestionCurrentBackEndValue(oW, "Unit", "Sidelite Operation", True, "")
         bIsRadiusHead = CC_IsRadiusHead(oW)

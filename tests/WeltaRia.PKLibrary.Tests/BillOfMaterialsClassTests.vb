@@ -66,4 +66,32 @@ Public Class BillOfMaterialsClassTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AHeritageSlidingDoorsBasicJambDepthIsItsJambBaseWhenItsFrameIsTwoAndAQuarterThick()
+        Using database As New LocalDatabase()
+            Dim unit As AWindow = UnitOfType(database, "Complete Unit")
+            unit.ParentWindowset.Name = "Sliding Patio Door"
+            unit.SeriesName = "Heritage Series"
+            ' Its product tree node, as the library caches the shared functions' queries (Jet's OLE DB is not here).
+            Dim tree As New System.Data.DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Sliding Patio Door", 0)
+            unit.LibraryObject.PropertyBag("SELECT NAME, PARENT FROM Tree WHERE ID = 0") = tree
+            Dim wrapping As New VSAWrapping
+            wrapping.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Casing-Jambs-Trim", .Name = "Casing-Jambs-Trim"})
+            wrapping.QuestionGroups("Casing-Jambs-Trim").Questions.Add(New Question With {.BackendName = "Jamb Base", .CurrentAnswer = New Answer With {.BackendName = "4 9/16"""}})
+            unit.ParentWrapping = wrapping
+            Dim thickness As New Question With {.BackendName = "Frame Thickness", .Visible = True, .CurrentAnswer = New Answer With {.BackendName = "2 1/4"""}}
+            unit.QuestionGroups("Unit").Questions.Add(thickness)
+
+            ' As the shared functions run it, by library ID: the 2 1/4" frame keeps its jamb base...
+            Dim depth = Function() CSng(unit.LibraryObject.RunPKLibraryClassFunction(1028, "BillOfMaterials_Wrapping", "WoodAddExtensionJambParts_GetBasicJambDepth", New Object() {unit, False}))
+            Assert.Equal(4.5625F, depth())
+            ' ...where another frame thickness takes 5".
+            thickness.CurrentAnswer = New Answer With {.BackendName = "1 3/4"""}
+            Assert.Equal(5.0F, depth())
+        End Using
+    End Sub
+
 End Class
