@@ -211,7 +211,7 @@ Partial Public Class Description
                                                 If subunit.SubUnitName.Contains("Left") Then
                                                     sashWidth = CustomValue("CalculateLeftSashOSMWidth", UnitList(Index).ParentCommon, subunit)
                                                 ElseIf subunit.SubUnitName.Contains("Right") Then
-                                                    sashWidth = CustomValue("CalculateRightSashOSMHeight", UnitList(Index).ParentCommon, subunit)
+                                                    sashWidth = CustomValue("CalculateRightSashOSMWidth", UnitList(Index).ParentCommon, subunit)
                                                 End If
                                             Else
                                                 sashWidth = CustomValue("CalculateFlankerSashOSMWidth", UnitList(Index).ParentCommon, subunit)

@@ -1,5 +1,6 @@
 Imports System.Collections
 Imports System.Data
+Imports WeltaRia.PKLibrary
 Imports WeltaRia
 Imports Xunit
 
@@ -33,7 +34,6 @@ Public Class DescriptionTests
             Dim asGlass As AWindow = glass
             asGlass.SubUnitName = "Glass"
             asGlass.VisualIndicator = "A"
-            asGlass.Dimensions = New DimensionList
             glass.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Internal Use"})
             glass.QuestionGroups("Internal Use").Questions.Add(New Question With {.BackendName = "Glass Drawing#", .CurrentStringValue = "GD-17"})
             asUnit.SubUnits.Add(glass)
@@ -46,6 +46,64 @@ Public Class DescriptionTests
             ' The shared functions read the group as "Internal use".
             Assert.Contains(common.ExtraFields,
                             Function(f) f.Name = "Description_ExtraFields_GlassDrawing" AndAlso f.Value = "A|GD-17")
+        End Using
+    End Sub
+
+    Private Shared Sub Answer(ByVal window As AWindow, ByVal question As String, ByVal value As String)
+        If window.QuestionGroups("Unit") Is Nothing Then window.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit", .Name = "Unit"})
+        window.QuestionGroups("Unit").Questions.Add(New Question With {.BackendName = question, .Visible = True, .CurrentAnswer = New Answer With {.BackendName = value, .DisplayName = value}})
+    End Sub
+
+    <Fact>
+    Public Sub ASlidingSashOnlyUnitsRightSashTakesItsReferenceSashSize()
+        Using database As New LocalDatabase("INSERT INTO AttributesGroup VALUES (362, 0)",
+                                            "INSERT INTO Attributes VALUES (362, 'DescBuild_Sash', 'Sash Only', '-', 'True', '2000-01-01')")
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            Dim group As New WindowGroup
+            Dim windowset As New Windowset With {.Name = "Double Sliding Window", .DisplayName = "Double Sliding Window", .ParentWindowGroup = group}
+            group.WindowSets.Add(windowset)
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            asUnit.SeriesName = "Classic Series"
+            asUnit.SubUnitName = "Unit"
+            asUnit.Shape = WindowTypes.WINDOW_STANDARD
+            asUnit.PropertyBag = New Hashtable
+            asUnit.Dimensions = New DimensionList
+            asUnit.DataAccess = database.Open()
+            Dim tree As New DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Double Sliding Window", 0)
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            Answer(asUnit, "Unit Type", "Sash Only")
+            Answer(asUnit, "Model", "Ultra")
+            Dim common As New VSACommon With {.WrappingQuestionGroups = New QuestionGroupList, .LibraryObject = asUnit.LibraryObject, .DataAccess = asUnit.DataAccess}
+            common.Windows.Add(unit)
+            common.WindowSets.Add(windowset)
+            asUnit.ParentCommon = common
+            ' The right sash's glass, 30 by 50.
+            Dim glass As New Window
+            Dim asGlass As AWindow = glass
+            asGlass.SubUnitName = "Right Glass"
+            asGlass.SubUnitType = SubUnitTypes.Transom
+            asGlass.Shape = WindowTypes.WINDOW_STANDARD
+            asGlass.Width = 30
+            asGlass.Height = 50
+            asGlass.ParentWindowset = windowset
+            asGlass.ParentCommon = common
+            asGlass.LibraryObject = asUnit.LibraryObject
+            Answer(asGlass, "Model", "Ultra")
+            asUnit.SubUnits.Add(glass)
+            asGlass.ParentWindow = unit
+
+            Dim description As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "230", "Description", 0)
+            Dim groups As New List(Of NonCS_Description.clsDescriptionGroup)
+            description.GetType().GetMethod("DescBuild_Sash", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(description, New Object() {common, Nothing, New NonCS_Description.clsDescription, groups})
+
+            ' Its width is the right sash's (the glass plus 3"), its height the flanker's (plus 2 5/8").
+            Dim sash As NonCS_Description.clsDescriptionGroup = groups.Single()
+            Assert.Equal("Reference Sash Size 33"" x 52 5/8""", sash.SubDescList(0).Desc)
         End Using
     End Sub
 
