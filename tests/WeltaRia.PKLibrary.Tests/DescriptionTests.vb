@@ -1,6 +1,5 @@
 Imports System.Collections
 Imports System.Data
-Imports WeltaRia.PKLibrary
 Imports WeltaRia
 Imports Xunit
 
@@ -34,6 +33,7 @@ Public Class DescriptionTests
             Dim asGlass As AWindow = glass
             asGlass.SubUnitName = "Glass"
             asGlass.VisualIndicator = "A"
+            asGlass.Dimensions = New DimensionList
             glass.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Internal Use"})
             glass.QuestionGroups("Internal Use").Questions.Add(New Question With {.BackendName = "Glass Drawing#", .CurrentStringValue = "GD-17"})
             asUnit.SubUnits.Add(glass)
@@ -98,11 +98,11 @@ Public Class DescriptionTests
             asGlass.ParentWindow = unit
 
             Dim description As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "230", "Description", 0)
-            Dim groups As New List(Of NonCS_Description.clsDescriptionGroup)
-            description.GetType().GetMethod("DescBuild_Sash", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(description, New Object() {common, Nothing, New NonCS_Description.clsDescription, groups})
+            Dim groups As New List(Of WeltaRia.PKLibrary.NonCS_Description.clsDescriptionGroup)
+            description.GetType().GetMethod("DescBuild_Sash", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(description, New Object() {common, Nothing, New WeltaRia.PKLibrary.NonCS_Description.clsDescription, groups})
 
             ' Its width is the right sash's (the glass plus 3"), its height the flanker's (plus 2 5/8").
-            Dim sash As NonCS_Description.clsDescriptionGroup = groups.Single()
+            Dim sash As WeltaRia.PKLibrary.NonCS_Description.clsDescriptionGroup = groups.Single()
             Assert.Equal("Reference Sash Size 33"" x 52 5/8""", sash.SubDescList(0).Desc)
         End Using
     End Sub
