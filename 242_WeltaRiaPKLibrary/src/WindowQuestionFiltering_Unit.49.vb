@@ -264,7 +264,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                         ' answer and locked at CommonLock_Level_Locked. For example, with A empty,
                         ' B at 2 1/4" and C: A is left alone, B is the source, and C is set to 2
                         ' 1/4" and locked.
-                        Dim backendframethickness As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(ww, "ThenThenUnit", "Frame Thickness", True)
+                        Dim backendframethickness As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(ww, "Unit", "Frame Thickness", True)
                         If FrameThickness1 = "" Then
                             If backendframethickness <> "" Then
                                 FrameThickness1 = backendframethickness

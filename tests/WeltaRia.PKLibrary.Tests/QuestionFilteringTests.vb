@@ -249,4 +249,54 @@ Public Class QuestionFilteringTests
         Assert.Equal({4, 4, 0}, {total, rectangles, shapes})
     End Sub
 
+    <Fact>
+    Public Sub TheUnitFilterGivesTheGroupsOtherUnitsTheFirstUnitsFrameThickness()
+        Using database As New LocalDatabase()
+            Dim group As New WindowGroup
+            Dim windowset As New Windowset With {.Name = "Sliding Patio Door", .DisplayName = "Sliding Patio Door", .ParentWindowGroup = group}
+            group.WindowSets.Add(windowset)
+            Dim tree As New System.Data.DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Sliding Patio Door", 0)
+            Dim library As New VSALibrary With {.DataAccess = database.Open(), .PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            ' Two 2 1/4" panel doors of the group, the first with a 2 1/4" frame, the second with a 1 3/4" one.
+            Dim thickness As New List(Of Question)
+            For Each frame In {"2 1/4""", "1 3/4"""}
+                Dim unit As New Window
+                Dim asUnit As AWindow = unit
+                asUnit.DataAccess = library.DataAccess
+                asUnit.LibraryObject = library
+                asUnit.PropertyBag = New System.Collections.Hashtable
+                asUnit.SeriesName = "Classic Series"
+                windowset.Windows.Add(unit)
+                asUnit.ParentWindowset = windowset
+                For Each name In {"Display", "Lineal-Bulk Parts", "myQ Pet Portal", "myQ Pet Portal Site Verification"}
+                    asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = name})
+                Next
+                Dim unitGroup As New QuestionGroup With {.BackendName = "Unit"}
+                For Each question In {"Unit Type|Complete Unit", "Panel Thickness|2 1/4"""}
+                    Dim q As New Question With {.BackendName = question.Split("|"c)(0), .QuestionType = QuestionTypes.Standard_Question, .Visible = True}
+                    q.Answers.Add(New Answer With {.BackendName = question.Split("|"c)(1), .Visible = True})
+                    q.CurrentAnswer = q.Answers(0)
+                    unitGroup.Questions.Add(q)
+                Next
+                Dim frameThickness As New Question With {.BackendName = "Frame Thickness", .QuestionType = QuestionTypes.Standard_Question, .Visible = True}
+                For Each answer In {"1 3/4""", "2 1/4"""}
+                    frameThickness.Answers.Add(New Answer With {.BackendName = answer, .Visible = True})
+                Next
+                frameThickness.CurrentAnswer = frameThickness.Answers(frame)
+                unitGroup.Questions.Add(frameThickness)
+                thickness.Add(frameThickness)
+                asUnit.QuestionGroups.Add(unitGroup)
+            Next
+
+            ' As the grille rating script runs it, on the first unit.
+            library.RunPKLibraryClassFunction(1003, "WindowQuestionFiltering_Unit", "QuestionFilters_Unit", New Object() {windowset.Windows(0)})
+
+            Assert.Equal("2 1/4""", thickness(1).CurrentAnswerBackendName)
+            Assert.True(thickness(1).Locked)
+        End Using
+    End Sub
+
 End Class
