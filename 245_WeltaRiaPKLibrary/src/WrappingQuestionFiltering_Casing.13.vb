@@ -314,7 +314,7 @@ Partial Public Class WrappingQuestionFiltering_Casing
                     Dim sStileMtl As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oSMG.WIDs(i), "Unit", "Sash Material", True, "")
                     Dim sPocket As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oSMG.WIDs(i), "Unit", "Pocket", True, "")
                     Dim sScreenMountingLoc As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oSMG.WIDs(i), "Hardware-Accessories", "Screen Mounting Location", True, "")
-                    Dim sHeadandSeat As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oSMG.WIDs(i), "Hardware-Accessories", "Head and Seat Board", True, "")
+                    Dim sHeadandSeat As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(CType(SourceWrap, VSAWrapping), "Casing-Jambs-Trim", "Head and Seat Board", True, "")
 
                     ' Bows and bays count only with a walk-out head and seat board, and door
                     ' transoms count only for crank-out or push-out models.

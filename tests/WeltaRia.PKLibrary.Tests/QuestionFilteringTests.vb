@@ -299,4 +299,43 @@ Public Class QuestionFilteringTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheCasingFilterOffersAModernTrimExtensionJambToAWalkOutCasementBow()
+        Using database As New LocalDatabase()
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            asUnit.DataAccess = database.Open()
+            Dim tree As New System.Data.DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Casement Bow", 0)
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            asUnit.PropertyBag = New System.Collections.Hashtable
+            asUnit.SeriesName = "Ultra Series"
+            Dim group As New WindowGroup
+            Dim windowset As New Windowset With {.Name = "Casement Bow", .DisplayName = "Casement Bow", .ParentWindowGroup = group}
+            group.WindowSets.Add(windowset)
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit"})
+            asUnit.QuestionGroups("Unit").Questions.Add(New Question With {.BackendName = "Unit Type", .Visible = True, .CurrentAnswer = New Answer With {.BackendName = "Complete Unit"}})
+            ' The wrapping's walk-out head and seat board, and a jamb 2" deeper than its base.
+            Dim wrapping As New VSAWrapping
+            wrapping.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Casing-Jambs-Trim"})
+            For Each question In {"Head and Seat Board|Walk Out", "Jamb Base|4 9/16""", "Jamb Depth|6 9/16"""}
+                wrapping.QuestionGroups("Casing-Jambs-Trim").Questions.Add(New Question With {.BackendName = question.Split("|"c)(0), .Visible = True, .CurrentAnswer = New Answer With {.BackendName = question.Split("|"c)(1)}})
+            Next
+            wrapping.Windows.Add(unit)
+            asUnit.ParentWrapping = wrapping
+            Dim modernTrim As New Question With {.BackendName = "Modern Trim Extension Jamb", .Visible = False}
+
+            ' As the casing filter (PK 1007) runs it for the wrapping's sub mull group.
+            Dim filter As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1007", "WrappingQuestionFiltering_Casing", 0)
+            filter.GetType().GetMethod("Validate_ModernTrimExtensionJamb", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(filter,
+                New Object() {wrapping, WeltaRia.PKLibrary.MullHelpers.GetSMGFromWindow(unit), "Ultra Series", modernTrim})
+
+            Assert.True(modernTrim.Visible)
+        End Using
+    End Sub
+
 End Class
