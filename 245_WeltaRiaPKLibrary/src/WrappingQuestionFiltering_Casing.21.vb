@@ -248,7 +248,7 @@ Partial Public Class WrappingQuestionFiltering_Casing
             Dim strCurrentWindowType As String = GetQuestionCurrentBackEndValue(oSMG.WIDs(i), "Unit", "Model", True, "")
             Dim strCurrentScreen As String = GetQuestionCurrentBackEndValue(oSMG.WIDs(i), "Hardware-Accessories", "Screen", True, "")
             Dim strCladProfile = GetQuestionCurrentBackEndValue(oSMG.WIDs(i), "Unit", "Clad Profile", True, "")
-            Dim strScreenRecessedHead As String = GetQuestionCurrentBackEndValue(oSMG.WIDs(i), "Hardware-Accessories", "Retaractable Screen with Recessed Head Location", True, "")
+            Dim strScreenRecessedHead As String = GetQuestionCurrentBackEndValue(oSMG.WIDs(i), "Hardware-Accessories", "Retractable Screen with Recessed Head Location", True, "")
 
             'Hide if Vinyl
             If CC_IsVinyl(oSMG.WIDs(i)) Then bVinyl = True

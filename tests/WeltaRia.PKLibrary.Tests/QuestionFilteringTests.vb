@@ -299,42 +299,67 @@ Public Class QuestionFilteringTests
         End Using
     End Sub
 
+    ''' <summary>A unit alone in its window set and group, in a wrapping; answers are "group|question|answer", the wrapping's in "Casing-Jambs-Trim".</summary>
+    Private Shared Function WrappedUnit(ByVal database As LocalDatabase, ByVal windowsetName As String, ByVal series As String, ByVal unitAnswers As String(), ByVal wrappingAnswers As String()) As AWindow
+        Dim unit As New Window
+        Dim asUnit As AWindow = unit
+        asUnit.DataAccess = database.Open()
+        Dim tree As New System.Data.DataTable
+        tree.Columns.Add("NAME")
+        tree.Columns.Add("PARENT", GetType(Integer))
+        tree.Rows.Add(windowsetName, 0)
+        asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+        asUnit.PropertyBag = New System.Collections.Hashtable
+        asUnit.SeriesName = series
+        Dim group As New WindowGroup
+        Dim windowset As New Windowset With {.Name = windowsetName, .DisplayName = windowsetName, .ParentWindowGroup = group}
+        group.WindowSets.Add(windowset)
+        windowset.Windows.Add(unit)
+        asUnit.ParentWindowset = windowset
+        Dim wrapping As New VSAWrapping
+        wrapping.Windows.Add(unit)
+        asUnit.ParentWrapping = wrapping
+        For Each answer In unitAnswers.Concat(wrappingAnswers.Select(Function(a) "Casing-Jambs-Trim|" & a))
+            Dim parts = answer.Split("|"c)
+            Dim groups As QuestionGroupList = If(unitAnswers.Contains(answer), asUnit.QuestionGroups, wrapping.QuestionGroups)
+            If groups(parts(0)) Is Nothing Then groups.Add(New QuestionGroup With {.BackendName = parts(0)})
+            groups(parts(0)).Questions.Add(New Question With {.BackendName = parts(1), .Visible = True, .CurrentAnswer = New Answer With {.BackendName = parts(2)}})
+        Next
+        Return unit
+    End Function
+
+    ''' <summary>Runs one of the casing filter's (PK 1007) checks on a unit's wrapping and sub mull group, as the filter's Validate does.</summary>
+    Private Shared Sub RunCasingCheck(ByVal check As String, ByVal unit As AWindow, ByVal question As Question, ParamArray series As Object())
+        Dim filter As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1007", "WrappingQuestionFiltering_Casing", 0)
+        filter.GetType().GetMethod(check, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(filter,
+            New Object() {unit.ParentWrapping, WeltaRia.PKLibrary.MullHelpers.GetSMGFromWindow(unit)}.Concat(series).Concat({question}).ToArray())
+    End Sub
+
     <Fact>
     Public Sub TheCasingFilterOffersAModernTrimExtensionJambToAWalkOutCasementBow()
         Using database As New LocalDatabase()
-            Dim unit As New Window
-            Dim asUnit As AWindow = unit
-            asUnit.DataAccess = database.Open()
-            Dim tree As New System.Data.DataTable
-            tree.Columns.Add("NAME")
-            tree.Columns.Add("PARENT", GetType(Integer))
-            tree.Rows.Add("Casement Bow", 0)
-            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
-            asUnit.PropertyBag = New System.Collections.Hashtable
-            asUnit.SeriesName = "Ultra Series"
-            Dim group As New WindowGroup
-            Dim windowset As New Windowset With {.Name = "Casement Bow", .DisplayName = "Casement Bow", .ParentWindowGroup = group}
-            group.WindowSets.Add(windowset)
-            windowset.Windows.Add(unit)
-            asUnit.ParentWindowset = windowset
-            asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit"})
-            asUnit.QuestionGroups("Unit").Questions.Add(New Question With {.BackendName = "Unit Type", .Visible = True, .CurrentAnswer = New Answer With {.BackendName = "Complete Unit"}})
             ' The wrapping's walk-out head and seat board, and a jamb 2" deeper than its base.
-            Dim wrapping As New VSAWrapping
-            wrapping.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Casing-Jambs-Trim"})
-            For Each question In {"Head and Seat Board|Walk Out", "Jamb Base|4 9/16""", "Jamb Depth|6 9/16"""}
-                wrapping.QuestionGroups("Casing-Jambs-Trim").Questions.Add(New Question With {.BackendName = question.Split("|"c)(0), .Visible = True, .CurrentAnswer = New Answer With {.BackendName = question.Split("|"c)(1)}})
-            Next
-            wrapping.Windows.Add(unit)
-            asUnit.ParentWrapping = wrapping
+            Dim unit = WrappedUnit(database, "Casement Bow", "Ultra Series", {"Unit|Unit Type|Complete Unit"},
+                                   {"Head and Seat Board|Walk Out", "Jamb Base|4 9/16""", "Jamb Depth|6 9/16"""})
             Dim modernTrim As New Question With {.BackendName = "Modern Trim Extension Jamb", .Visible = False}
 
-            ' As the casing filter (PK 1007) runs it for the wrapping's sub mull group.
-            Dim filter As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1007", "WrappingQuestionFiltering_Casing", 0)
-            filter.GetType().GetMethod("Validate_ModernTrimExtensionJamb", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(filter,
-                New Object() {wrapping, WeltaRia.PKLibrary.MullHelpers.GetSMGFromWindow(unit), "Ultra Series", modernTrim})
+            RunCasingCheck("Validate_ModernTrimExtensionJamb", unit, modernTrim, "Ultra Series")
 
             Assert.True(modernTrim.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheCasingFilterHidesOffsetJambsFromAPushOutWithARecessedHeadRetractableScreen()
+        Using database As New LocalDatabase()
+            Dim unit = WrappedUnit(database, "Casement", "Classic Series",
+                                   {"Unit|Unit Type|Complete Unit", "Unit|Model|Push Out", "Hardware-Accessories|Screen|Retractable Screen",
+                                    "Hardware-Accessories|Retractable Screen with Recessed Head Location|Yes"}, {"Jamb Depth|6 9/16"""})
+            Dim offsetJambs As New Question With {.BackendName = "Offset Jambs", .Visible = True}
+
+            RunCasingCheck("Validate_OffsetJambsQuestion", unit, offsetJambs)
+
+            Assert.False(offsetJambs.Visible)
         End Using
     End Sub
 
