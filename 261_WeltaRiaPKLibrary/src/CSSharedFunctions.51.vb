@@ -75,7 +75,7 @@ Partial Public Class CSSharedFunctions
         Dim strComponentPartNumber As String = GetQuestionCurrentBackEndValue(oWindow, "Lineal-Bulk Parts", "Component Part Number", True)
         Dim strTypeOfPart As String = GetQuestionCurrentBackEndValue(oWindow, "Lineal-Bulk Parts", "Type of Part", True)
         Dim strExteriorColor As String = GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Exterior Color", True)
-        Dim strFrameAssemble As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Frame Assemble", True)
+        Dim strFrameAssemble As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Frame Assembly", True)
         Dim strWhichPiece As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Which Piece", True)
         Dim strHinging As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Hinging", True)
         Dim strWindowHardware As String = GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Window Hardware", True)

@@ -1,3 +1,4 @@
+Imports System.Collections
 Imports WeltaRia
 Imports WeltaRia.PKLibrary
 Imports Xunit
@@ -45,6 +46,33 @@ Public Class SharedFunctionsTests
         Assert.Equal(2, groups.Count)
         Assert.Equal(New Object() {a}, groups(0).WIDs.ToArray())
         Assert.Equal(New Object() {b, c}, groups(1).WIDs.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ASlidingDoorsScrewPackageIsLookedUpByItsFrameAssembly()
+        Using database As New LocalDatabase()
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            asUnit.DataAccess = database.Open()
+            Dim tree As New System.Data.DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Sliding Patio Door", 0)
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            asUnit.PropertyBag = New Hashtable
+            asUnit.SeriesName = "Classic Series"
+            Dim windowset As New Windowset With {.Name = "Sliding Patio Door", .DisplayName = "Sliding Patio Door"}
+            windowset.LayoutQuestions.Add(New Question With {.BackendName = "Number of Panels Wide", .CurrentFloatValue = 2})
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit"})
+            For Each question In {"Component Part|Accessory Screw Package", "Frame Assembly|Frame Setup - Panel(s) Installed"}
+                asUnit.QuestionGroups("Unit").Questions.Add(New Question With {.BackendName = question.Split("|"c)(0), .Visible = True, .CurrentAnswer = New Answer With {.BackendName = question.Split("|"c)(1)}})
+            Next
+
+            ' A two-wide door set up with its panels installed takes the set-up package.
+            Assert.Equal("Accessory Screw Package|2WideSIA|-", CSSharedFunctions.CustomString("ReturnComponentLookup", Nothing, unit))
+        End Using
     End Sub
 
 End Class
