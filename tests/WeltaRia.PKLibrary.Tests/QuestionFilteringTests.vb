@@ -249,4 +249,118 @@ Public Class QuestionFilteringTests
         Assert.Equal({4, 4, 0}, {total, rectangles, shapes})
     End Sub
 
+    <Fact>
+    Public Sub TheUnitFilterGivesTheGroupsOtherUnitsTheFirstUnitsFrameThickness()
+        Using database As New LocalDatabase()
+            Dim group As New WindowGroup
+            Dim windowset As New Windowset With {.Name = "Sliding Patio Door", .DisplayName = "Sliding Patio Door", .ParentWindowGroup = group}
+            group.WindowSets.Add(windowset)
+            Dim tree As New System.Data.DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Sliding Patio Door", 0)
+            Dim library As New VSALibrary With {.DataAccess = database.Open(), .PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            ' Two 2 1/4" panel doors of the group, the first with a 2 1/4" frame, the second with a 1 3/4" one.
+            Dim thickness As New List(Of Question)
+            For Each frame In {"2 1/4""", "1 3/4"""}
+                Dim unit As New Window
+                Dim asUnit As AWindow = unit
+                asUnit.DataAccess = library.DataAccess
+                asUnit.LibraryObject = library
+                asUnit.PropertyBag = New System.Collections.Hashtable
+                asUnit.SeriesName = "Classic Series"
+                windowset.Windows.Add(unit)
+                asUnit.ParentWindowset = windowset
+                For Each name In {"Display", "Lineal-Bulk Parts", "myQ Pet Portal", "myQ Pet Portal Site Verification"}
+                    asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = name})
+                Next
+                Dim unitGroup As New QuestionGroup With {.BackendName = "Unit"}
+                For Each question In {"Unit Type|Complete Unit", "Panel Thickness|2 1/4"""}
+                    Dim q As New Question With {.BackendName = question.Split("|"c)(0), .QuestionType = QuestionTypes.Standard_Question, .Visible = True}
+                    q.Answers.Add(New Answer With {.BackendName = question.Split("|"c)(1), .Visible = True})
+                    q.CurrentAnswer = q.Answers(0)
+                    unitGroup.Questions.Add(q)
+                Next
+                Dim frameThickness As New Question With {.BackendName = "Frame Thickness", .QuestionType = QuestionTypes.Standard_Question, .Visible = True}
+                For Each answer In {"1 3/4""", "2 1/4"""}
+                    frameThickness.Answers.Add(New Answer With {.BackendName = answer, .Visible = True})
+                Next
+                frameThickness.CurrentAnswer = frameThickness.Answers(frame)
+                unitGroup.Questions.Add(frameThickness)
+                thickness.Add(frameThickness)
+                asUnit.QuestionGroups.Add(unitGroup)
+            Next
+
+            ' As the grille rating script runs it, on the first unit.
+            library.RunPKLibraryClassFunction(1003, "WindowQuestionFiltering_Unit", "QuestionFilters_Unit", New Object() {windowset.Windows(0)})
+
+            Assert.Equal("2 1/4""", thickness(1).CurrentAnswerBackendName)
+            Assert.True(thickness(1).Locked)
+        End Using
+    End Sub
+
+    ''' <summary>A unit alone in its window set and group, in a wrapping; answers are "group|question|answer", the wrapping's in "Casing-Jambs-Trim".</summary>
+    Private Shared Function WrappedUnit(ByVal database As LocalDatabase, ByVal windowsetName As String, ByVal series As String, ByVal unitAnswers As String(), ByVal wrappingAnswers As String()) As AWindow
+        Dim unit As New Window
+        Dim asUnit As AWindow = unit
+        asUnit.DataAccess = database.Open()
+        Dim tree As New System.Data.DataTable
+        tree.Columns.Add("NAME")
+        tree.Columns.Add("PARENT", GetType(Integer))
+        tree.Rows.Add(windowsetName, 0)
+        asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+        asUnit.PropertyBag = New System.Collections.Hashtable
+        asUnit.SeriesName = series
+        Dim group As New WindowGroup
+        Dim windowset As New Windowset With {.Name = windowsetName, .DisplayName = windowsetName, .ParentWindowGroup = group}
+        group.WindowSets.Add(windowset)
+        windowset.Windows.Add(unit)
+        asUnit.ParentWindowset = windowset
+        Dim wrapping As New VSAWrapping
+        wrapping.Windows.Add(unit)
+        asUnit.ParentWrapping = wrapping
+        For Each answer In unitAnswers.Concat(wrappingAnswers.Select(Function(a) "Casing-Jambs-Trim|" & a))
+            Dim parts = answer.Split("|"c)
+            Dim groups As QuestionGroupList = If(unitAnswers.Contains(answer), asUnit.QuestionGroups, wrapping.QuestionGroups)
+            If groups(parts(0)) Is Nothing Then groups.Add(New QuestionGroup With {.BackendName = parts(0)})
+            groups(parts(0)).Questions.Add(New Question With {.BackendName = parts(1), .Visible = True, .CurrentAnswer = New Answer With {.BackendName = parts(2)}})
+        Next
+        Return unit
+    End Function
+
+    ''' <summary>Runs one of the casing filter's (PK 1007) checks on a unit's wrapping and sub mull group, as the filter's Validate does.</summary>
+    Private Shared Sub RunCasingCheck(ByVal check As String, ByVal unit As AWindow, ByVal question As Question, ParamArray series As Object())
+        Dim filter As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1007", "WrappingQuestionFiltering_Casing", 0)
+        filter.GetType().GetMethod(check, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(filter,
+            New Object() {unit.ParentWrapping, WeltaRia.PKLibrary.MullHelpers.GetSMGFromWindow(unit)}.Concat(series).Concat({question}).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub TheCasingFilterOffersAModernTrimExtensionJambToAWalkOutCasementBow()
+        Using database As New LocalDatabase()
+            ' The wrapping's walk-out head and seat board, and a jamb 2" deeper than its base.
+            Dim unit = WrappedUnit(database, "Casement Bow", "Ultra Series", {"Unit|Unit Type|Complete Unit"},
+                                   {"Head and Seat Board|Walk Out", "Jamb Base|4 9/16""", "Jamb Depth|6 9/16"""})
+            Dim modernTrim As New Question With {.BackendName = "Modern Trim Extension Jamb", .Visible = False}
+
+            RunCasingCheck("Validate_ModernTrimExtensionJamb", unit, modernTrim, "Ultra Series")
+
+            Assert.True(modernTrim.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheCasingFilterHidesOffsetJambsFromAPushOutWithARecessedHeadRetractableScreen()
+        Using database As New LocalDatabase()
+            Dim unit = WrappedUnit(database, "Casement", "Classic Series",
+                                   {"Unit|Unit Type|Complete Unit", "Unit|Model|Push Out", "Hardware-Accessories|Screen|Retractable Screen",
+                                    "Hardware-Accessories|Retractable Screen with Recessed Head Location|Yes"}, {"Jamb Depth|6 9/16"""})
+            Dim offsetJambs As New Question With {.BackendName = "Offset Jambs", .Visible = True}
+
+            RunCasingCheck("Validate_OffsetJambsQuestion", unit, offsetJambs)
+
+            Assert.False(offsetJambs.Visible)
+        End Using
+    End Sub
+
 End Class
