@@ -6,9 +6,10 @@ namespace TormeVex
     public partial class MultilevelBom
     {
         /// <summary>
-        /// The multi-level bills of a BOM's line items (LineItemBOMs/LineItemBOM, or one LineItemBOM
-        /// as the root) whose Multi is set: the common bills two levels under CommonBOMS and each
-        /// window's bills under Windows/*/BOMS, one wrapper per line item.
+        /// The multi-level bills of a BOM's line items (LineItemBOMs/LineItemBOM, else each LineItemBOM
+        /// in it, such as those GetMultiLevelBomXml puts under its LineItem elements) whose Multi is set:
+        /// the common bills two levels under CommonBOMS and each window's bills under Windows/*/BOMS,
+        /// one wrapper per line item.
         /// </summary>
         public static List<MultilevelBomWrapper> GetMultilevelBillOfMaterialsForLine(string xml)
         {
@@ -16,7 +17,7 @@ namespace TormeVex
             XmlDocument doc = new XmlDocument();
             doc.LoadXml(xml);
             XmlNode lineItemBoms = doc.DocumentElement.SelectSingleNode("LineItemBOMs");
-            XmlNodeList lines = lineItemBoms != null ? lineItemBoms.ChildNodes : doc.SelectNodes("LineItemBOM");
+            XmlNodeList lines = lineItemBoms != null ? lineItemBoms.ChildNodes : doc.SelectNodes("//LineItemBOM");
             foreach (XmlNode line in lines)
             {
                 XmlAttribute multi = line.Attributes["Multi"];

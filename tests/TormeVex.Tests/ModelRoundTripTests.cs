@@ -48,6 +48,25 @@ namespace TormeVex.Tests
         }
 
         [Fact]
+        public void LineBom_TheBomsOfItsLineItemsReadBackAsTheirAssemblies()
+        {
+            // 016's GenerateBOM writes a line's BOM with GetMultiLevelBomXml; 044's BOM cost export and
+            // 272's BOM viewer read it with GetMultilevelBillOfMaterialsForLine. Each line item's BOMXML
+            // is its LineItemBOM (Value = the line item's ID), as the server stores it.
+            var line = new TormeVex.Quotation.clsLineItemMaster();
+            line.LineItems.Add(new TormeVex.Quotation.clsLineItem { LineItemID = Id1, BOMXML = "<LineItemBOM Value=\"" + Id1 + "\" Multi=\"True\">"
+                + "<CommonBOMS><BOMGroup><multilevelbom><name>Frame</name></multilevelbom></BOMGroup></CommonBOMS>"
+                + "<Windows><Window><BOMS><BOM><multilevelbom><name>Sash</name><value>2</value></multilevelbom></BOM></BOMS></Window></Windows></LineItemBOM>" });
+
+            List<MultilevelBomWrapper> boms = MultilevelBom.GetMultilevelBillOfMaterialsForLine(TormeVex.ConfiguratorAndEditor.ConfiguratorUtilities.GetMultiLevelBomXml(line));
+
+            MultilevelBomWrapper item = Assert.Single(boms);
+            Assert.Equal(Id1.ToString(), item.LineItemID);
+            Assert.Equal("Frame", ((MultilevelBom)Assert.Single(item.CommonAssemblies)).Name);
+            Assert.Equal(2, ((MultilevelBom)Assert.Single(Assert.Single(item.WindowAssemblies))).Value);
+        }
+
+        [Fact]
         public void QuoteContact_ReadsBackWhatItWrote()
         {
             var contact = new ClientsStruct { ClientID = Id1, ShipName = "Lee", ShipDiscount = 2.5f, BillingSameAsShipping = true, JobAddress = "1 Dock Rd", CustAccountID = 7 };
