@@ -3,7 +3,7 @@ using TormeVex.Quotation;
 
 namespace TormeVex
 {
-    /// <summary>One value of a history snapshot: a field's display name, its value as text and how a change of it is shown.</summary>
+    /// <summary>One value of a history snapshot: a field's display and backend names, its value as text and how a change of it is shown.</summary>
     public class HistoryData
     {
         public string BackendName { get; set; }
@@ -15,6 +15,7 @@ namespace TormeVex
         {
             writer.WriteStartElement("Entry");
             writer.WriteAttributeString("Name", DisplayName);
+            writer.WriteAttributeString("BackendName", BackendName);
             writer.WriteAttributeString("Handling", Handling.ToString());
             writer.WriteString(Data ?? string.Empty);
             writer.WriteEndElement();
@@ -25,7 +26,7 @@ namespace TormeVex
             return new HistoryData
             {
                 DisplayName = element.GetAttribute("Name"),
-                BackendName = element.GetAttribute("Name"),
+                BackendName = element.HasAttribute("BackendName") ? element.GetAttribute("BackendName") : element.GetAttribute("Name"),
                 Handling = (HistoryDetailHandling)System.Enum.Parse(typeof(HistoryDetailHandling), element.GetAttribute("Handling")),
                 Data = element.InnerText
             };

@@ -6,7 +6,7 @@ namespace TormeVex
     /// <summary>
     /// A snapshot of an object's fields for its change history, in groups by backend name. Two
     /// snapshots are compared group by group and field by field; the XML form is
-    /// &lt;Group Name=".." Display=".."&gt;&lt;Entry Name=".." Handling=".."&gt;value&lt;/Entry&gt;...&lt;/Group&gt;.
+    /// &lt;Group Name=".." Display=".."&gt;&lt;Entry Name=".." BackendName=".." Handling=".."&gt;value&lt;/Entry&gt;...&lt;/Group&gt;.
     /// </summary>
     public class HistoryGroups : Dictionary<string, HistoryGroup>
     {

@@ -67,6 +67,21 @@ namespace TormeVex.Tests
         }
 
         [Fact]
+        public void HistorySnapshot_ReadBackKeysEachFieldByItsBackendName()
+        {
+            // 276 compares the snapshot stored at check-out, read back from its XML, with a new one,
+            // finding each old field by the new field's backend name (a quote note by its field, a
+            // discount by its ID, the room by "Comment").
+            var history = new QuoteHistory();
+            history.History.CreateGroup("Notes", "QuoteNotes").HistoryEntries.AddEntry("Customer Notes", "note1", "Call first");
+            var loaded = new QuoteHistory();
+            loaded.LoadSerialization(history.GetSerialization());
+
+            HistoryData note = loaded.History["QuoteNotes"].HistoryEntries["note1"];
+            Assert.Equal(("note1", "Customer Notes", "Call first"), (note.BackendName, note.DisplayName, note.Data));
+        }
+
+        [Fact]
         public void QuoteContact_ReadsBackWhatItWrote()
         {
             var contact = new ClientsStruct { ClientID = Id1, ShipName = "Lee", ShipDiscount = 2.5f, BillingSameAsShipping = true, JobAddress = "1 Dock Rd", CustAccountID = 7 };
