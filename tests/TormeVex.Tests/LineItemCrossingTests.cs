@@ -27,5 +27,19 @@ namespace TormeVex.Tests
             Assert.Empty(back.CostMods);
             Assert.Equal((100.5, "<BOM />"), (back.DealerPrice, back.BOMXML));
         }
+
+        [Fact]
+        public void AConfiguratorSwitchKeepsTheTypeItAsksForOnItsWayBack()
+        {
+            // 172 asks for another configurator by clearing the line's ConfiguratorID and setting its first
+            // line item's ConfiguratorType; 016's DoSwitchConfigurators reads that type from the lines its
+            // configurator parameters bring back from the configurator's domain.
+            clsLineItemMaster line = new clsLineItemMaster();
+            line.AddLineItem(new clsLineItem { ConfiguratorType = ConfiguratorTypes.Catalog });
+            var back = new ConfiguratorLineItemMasterParams();
+            back.LoadSerialization(new ConfiguratorLineItemMasterParams { LineItemMasterList = new LineItemMasterList { line } }.GetSerialization());
+
+            Assert.Equal(ConfiguratorTypes.Catalog, back.LineItemMasterList[0].LineItems[0].ConfiguratorType);
+        }
     }
 }

@@ -106,7 +106,7 @@ namespace TormeVex.Quotation
 
         /// <summary>
         /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields as attributes (its drawing's primes in base64), a
-        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its quantity, cancel state, prices, modifiers, discounts, drawing and BOM
+        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its quantity, cancel state, configurator type, prices, modifiers, discounts, drawing and BOM
         /// too, its sub-lines nested) and nested sub-lines.
         /// </summary>
         public string GetSerialization()
@@ -166,6 +166,7 @@ namespace TormeVex.Quotation
             element.SetAttribute("PurchasingLeadTime", XmlConvert.ToString(item.PurchasingLeadTime));
             element.SetAttribute("Quantity", XmlConvert.ToString(item.Quantity));
             element.SetAttribute("Canceled", XmlConvert.ToString((int)item.Canceled));
+            element.SetAttribute("ConfiguratorType", XmlConvert.ToString((int)item.ConfiguratorType));
             element.SetAttribute("Field1", item.ExtraFields[0] ?? string.Empty);
             element.SetAttribute("Field2", item.ExtraFields[1] ?? string.Empty);
             foreach (string name in LineItemPrices)
@@ -284,6 +285,8 @@ namespace TormeVex.Quotation
                 item.Quantity = XmlConvert.ToSingle(element.GetAttribute("Quantity"));
                 item.Canceled = (CanceledStatus)XmlConvert.ToInt32(element.GetAttribute("Canceled"));
             }
+            if (element.HasAttribute("ConfiguratorType"))
+                item.ConfiguratorType = (ConfiguratorTypes)XmlConvert.ToInt32(element.GetAttribute("ConfiguratorType"));
             item.ExtraFields[0] = element.GetAttribute("Field1");
             item.ExtraFields[1] = element.GetAttribute("Field2");
             foreach (string name in LineItemPrices)
