@@ -41,5 +41,18 @@ namespace TormeVex.Tests
 
             Assert.Equal(ConfiguratorTypes.Catalog, back.LineItemMasterList[0].LineItems[0].ConfiguratorType);
         }
+
+        [Fact]
+        public void ALineItemBackFromItsUnitConfiguratorKeepsWhatTheConfiguratorMadeIt()
+        {
+            // 016's UpdateLI replaces the line item with the one its unit configurator hands back; the next
+            // update finds its configurator by the item's ConfiguratorID, and 293 tells a special order unit
+            // by its flag. The configurator sets them with the product and category codes (WeltaRia.BusinessLogic).
+            var line = new clsLineItem { ConfiguratorID = System.Guid.NewGuid(), SpecialOrderUnit = true, ProductCode = "DH-3624", CategoryCode = "DH" };
+            clsLineItem back = new clsLineItem();
+            back.LoadSerialization(line.GetSerialization());
+
+            Assert.Equal((line.ConfiguratorID, true, "DH-3624", "DH"), (back.ConfiguratorID, back.SpecialOrderUnit, back.ProductCode, back.CategoryCode));
+        }
     }
 }

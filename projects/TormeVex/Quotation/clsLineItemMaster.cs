@@ -106,7 +106,7 @@ namespace TormeVex.Quotation
 
         /// <summary>
         /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields as attributes (its drawing's primes in base64), a
-        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its quantity, cancel state, configurator type, prices, modifiers, discounts, drawing and BOM
+        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its quantity, cancel state, configurator type and ID, special order flag, product and category codes, prices, modifiers, discounts, drawing and BOM
         /// too, its sub-lines nested) and nested sub-lines.
         /// </summary>
         public string GetSerialization()
@@ -167,6 +167,10 @@ namespace TormeVex.Quotation
             element.SetAttribute("Quantity", XmlConvert.ToString(item.Quantity));
             element.SetAttribute("Canceled", XmlConvert.ToString((int)item.Canceled));
             element.SetAttribute("ConfiguratorType", XmlConvert.ToString((int)item.ConfiguratorType));
+            element.SetAttribute("ItemConfiguratorID", item.ConfiguratorID.ToString());
+            element.SetAttribute("SpecialOrderUnit", XmlConvert.ToString(item.SpecialOrderUnit));
+            element.SetAttribute("ProductCode", item.ProductCode ?? string.Empty);
+            element.SetAttribute("CategoryCode", item.CategoryCode ?? string.Empty);
             element.SetAttribute("Field1", item.ExtraFields[0] ?? string.Empty);
             element.SetAttribute("Field2", item.ExtraFields[1] ?? string.Empty);
             foreach (string name in LineItemPrices)
@@ -287,6 +291,13 @@ namespace TormeVex.Quotation
             }
             if (element.HasAttribute("ConfiguratorType"))
                 item.ConfiguratorType = (ConfiguratorTypes)XmlConvert.ToInt32(element.GetAttribute("ConfiguratorType"));
+            if (element.HasAttribute("ItemConfiguratorID"))
+            {
+                item.ConfiguratorID = new Guid(element.GetAttribute("ItemConfiguratorID"));
+                item.SpecialOrderUnit = XmlConvert.ToBoolean(element.GetAttribute("SpecialOrderUnit"));
+                item.ProductCode = element.GetAttribute("ProductCode");
+                item.CategoryCode = element.GetAttribute("CategoryCode");
+            }
             item.ExtraFields[0] = element.GetAttribute("Field1");
             item.ExtraFields[1] = element.GetAttribute("Field2");
             foreach (string name in LineItemPrices)
