@@ -27,5 +27,32 @@ namespace TormeVex.Tests
             Assert.Empty(back.CostMods);
             Assert.Equal((100.5, "<BOM />"), (back.DealerPrice, back.BOMXML));
         }
+
+        [Fact]
+        public void AConfiguratorSwitchKeepsTheTypeItAsksForOnItsWayBack()
+        {
+            // 172 asks for another configurator by clearing the line's ConfiguratorID and setting its first
+            // line item's ConfiguratorType; 016's DoSwitchConfigurators reads that type from the lines its
+            // configurator parameters bring back from the configurator's domain.
+            clsLineItemMaster line = new clsLineItemMaster();
+            line.AddLineItem(new clsLineItem { ConfiguratorType = ConfiguratorTypes.Catalog });
+            var back = new ConfiguratorLineItemMasterParams();
+            back.LoadSerialization(new ConfiguratorLineItemMasterParams { LineItemMasterList = new LineItemMasterList { line } }.GetSerialization());
+
+            Assert.Equal(ConfiguratorTypes.Catalog, back.LineItemMasterList[0].LineItems[0].ConfiguratorType);
+        }
+
+        [Fact]
+        public void ALineItemBackFromItsUnitConfiguratorKeepsWhatTheConfiguratorMadeIt()
+        {
+            // 016's UpdateLI replaces the line item with the one its unit configurator hands back; the next
+            // update finds its configurator by the item's ConfiguratorID, and 293 tells a special order unit
+            // by its flag. The configurator sets them with the product and category codes (WeltaRia.BusinessLogic).
+            var line = new clsLineItem { ConfiguratorID = System.Guid.NewGuid(), SpecialOrderUnit = true, ProductCode = "DH-3624", CategoryCode = "DH" };
+            clsLineItem back = new clsLineItem();
+            back.LoadSerialization(line.GetSerialization());
+
+            Assert.Equal((line.ConfiguratorID, true, "DH-3624", "DH"), (back.ConfiguratorID, back.SpecialOrderUnit, back.ProductCode, back.CategoryCode));
+        }
     }
 }
