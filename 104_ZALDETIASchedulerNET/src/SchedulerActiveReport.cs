@@ -174,10 +174,10 @@ namespace ZALDETIA.SchedulerNET
             {
                 PageSettings = new ActiveReportPageSettings(LayoutType);
 
-                //Set the page paper size to the default printer size
+                //Set the page paper size to the default printer size (hundredths of an inch; the page settings are in inches)
                 System.Drawing.Printing.PrinterSettings ps = new System.Drawing.Printing.PrinterSettings();
-                PageSettings.PaperHeight = ps.DefaultPageSettings.PaperSize.Height;
-                PageSettings.PaperWidth = ps.DefaultPageSettings.PaperSize.Width;
+                PageSettings.PaperHeight = ps.DefaultPageSettings.PaperSize.Height / 100f;
+                PageSettings.PaperWidth = ps.DefaultPageSettings.PaperSize.Width / 100f;
             }
         }
 
