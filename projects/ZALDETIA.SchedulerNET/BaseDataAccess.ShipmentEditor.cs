@@ -26,13 +26,17 @@ namespace ZALDETIA.SchedulerNET
                 Procedure(Connection, procedure, parameters).ExecuteNonQuery();
         }
 
-        /// <summary>The shipments of the IDs, each with its work order groups.</summary>
+        /// <summary>The shipments of the IDs, each with its work order groups and its picked trailer (TruckObj, of its TruckingID).</summary>
         public virtual ShipmentList GetShipments(List<int> ShipmentIDs, SqlConnection Connection)
         {
             ShipmentList shipments = new ShipmentList();
             shipments.AddRange(FillList<Shipment>(Query("GetShipmentsByIDs", "@ShipmentIDs", string.Join(",", ShipmentIDs))));
+            TruckList trucks = shipments.Any(s => s.TruckingID != 0) ? GetAllTrucks("0") : new TruckList();
             foreach (Shipment shipment in shipments)
+            {
                 shipment.WorkOrderGroups.AddRange(FillList<WorkOrderGroup>(Query("GetWorkOrderGroupsForShipment", "@ShipmentID", shipment.ID)));
+                shipment.TruckObj = trucks.Find(t => t.ID == shipment.TruckingID);
+            }
             return shipments;
         }
 
@@ -110,7 +114,8 @@ namespace ZALDETIA.SchedulerNET
                         Shipment.WorkOrderGroups.Remove(group);
         }
 
-        /// <summary>Saves the shipment (ID 0: adds it, and it takes its new ID) and its work order groups.</summary>
+        /// <summary>Saves the shipment (ID 0: adds it, and it takes its new ID) with its picked trailer's ID (0 for a typed-in one)
+        /// and its work order groups.</summary>
         public virtual void AddSmartShipment(Shipment Shipment, SqlConnection Connection)
         {
             Shipment.ID = Convert.ToInt32(ScalarOn(Connection, "AddSmartShipment", "@ID", Shipment.ID, "@ShipmentNumber", Shipment.ShipmentNumber,
@@ -118,7 +123,7 @@ namespace ZALDETIA.SchedulerNET
                 "@ShipDate", NullDate(Shipment.ShipDate), "@ReturnDate", NullDate(Shipment.ReturnDate), "@ShippingZoneID", Shipment.ShippingZoneID,
                 "@ShippingMethodID", Shipment.ShippingMethodID, "@TrackingNumber", Shipment.TrackingNumber, "@WeightType", (int)Shipment.WeightType,
                 "@IsFinishPlanning", Shipment.IsFinishPlanning, "@BranchID", Shipment.BranchID, "@ReceivingBranchID", Shipment.ReceivingBranchID,
-                "@InternalShipmentStatus", (int)Shipment.InternalShipmentStatus, "@TruckingID", Shipment.TruckingID, "@TrailerType", Shipment.TrailerType,
+                "@InternalShipmentStatus", (int)Shipment.InternalShipmentStatus, "@TruckingID", Shipment.TruckObj == null ? 0 : Shipment.TruckObj.ID, "@TrailerType", Shipment.TrailerType,
                 "@TrailerCapacity", Shipment.TrailerCapacity, "@DockNumber", Shipment.DockNumber, "@DriverID", Shipment.DriverID));
             foreach (WorkOrderGroup group in Shipment.WorkOrderGroups)
             {

@@ -156,7 +156,7 @@ namespace ZALDETIA.SchedulerNET
                 return Procedure(connection, procedure, parameters).ExecuteNonQuery();
         }
 
-        protected object Scalar(string procedure, params object[] parameters)
+        protected virtual object Scalar(string procedure, params object[] parameters)
         {
             using (SqlConnection connection = GetFENMEROConn())
                 return Procedure(connection, procedure, parameters).ExecuteScalar();
