@@ -231,7 +231,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
         {
             // Only attribute-rule (non-dimensional) tables are supported, and only for the use
             // types listed below.
-            if (lookupType != RuleLookupTypes.AttributeRule)
+            if (!IsAttributeRule(useType, lookupType))
             {
                 return false;
             }
@@ -247,6 +247,16 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                 default:
                     return false;
             }
+        }
+
+        /// <summary>
+        /// True for AttributeRule, and for a drawing parameter table list the lookup type its form opens it under
+        /// (Dimensional) or its tables are loaded with (DatabaseLookup): those tables have no lookup type column.
+        /// </summary>
+        private static bool IsAttributeRule(RuleLookupUseTypes useType, RuleLookupTypes lookupType)
+        {
+            return lookupType == RuleLookupTypes.AttributeRule || useType == RuleLookupUseTypes.DrawingParameter &&
+                (lookupType == RuleLookupTypes.Dimensional || lookupType == RuleLookupTypes.DatabaseLookup);
         }
 
         /// <summary>
@@ -1005,7 +1015,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
         /// <param name="lookupTableID">ID and name of the lookup table.</param>
         private void WriteLookupTableXML(XmlWriter writer, NameID lookupTableID)
         {
-            if (LookupType != RuleLookupTypes.AttributeRule)
+            if (!IsAttributeRule(UseType, LookupType))
             {
                 // just non-dim for now
                 throw new NotImplementedException();
@@ -1038,7 +1048,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             // The use type and lookup type are checked after LookupTableID has been written.
             // Because the throw stops the export, that partial element does not reach the
             // clipboard.
-            if (details.ParentLookup.UseType != UseType || details.ParentLookup.LookupType != LookupType)
+            if (details.ParentLookup.UseType != UseType || details.ParentLookup.LookupType != LookupType && !IsAttributeRule(UseType, details.ParentLookup.LookupType))
             {
                 throw new InvalidOperationException(string.Format("Lookup table {0} has the wrong use type or lookup type for this export.", GetNameAndID(lookupTableID)));
             }
@@ -1395,7 +1405,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                 throw new ApplicationException(string.Format("The lookup tables cannot be imported into this lookup table list of type {0} - {1} since they were exported from a list of type {2} - {3}.", UseType.ToString(), LookupType.ToString(), 
                     useType.ToString(), lookupType.ToString()));
             }
-            if (lookupType != RuleLookupTypes.AttributeRule)
+            if (!IsAttributeRule(useType, lookupType))
             {
                 throw new NotImplementedException();
             }
@@ -1521,7 +1531,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
         /// <param name="table">The lookup table.</param>
         private void LoadColumnDefinitionFromXML(XmlElement colNode, RuleLookup table)
         {
-            if (table.LookupType != RuleLookupTypes.AttributeRule)
+            if (!IsAttributeRule(table.UseType, table.LookupType))
             {
                 throw new ApplicationException(string.Format("Lookup table {0} has column definitions but isn't a non-dimensional table. The import does not support this.", table.ID));
             }
@@ -1765,7 +1775,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
         /// <param name="table">The lookup table.</param>
         private void LoadCellValuesFromXML(XmlElement rowsNode, RuleLookupAttrRecordList table)
         {
-            if (table.ParentLookup.LookupType != RuleLookupTypes.AttributeRule)
+            if (!IsAttributeRule(table.ParentLookup.UseType, table.ParentLookup.LookupType))
             {
                 throw new NotImplementedException();
             }
@@ -2031,7 +2041,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             switch (UseType)
             {
                 case RuleLookupUseTypes.DrawingParameter:
-                    if (LookupType != RuleLookupTypes.AttributeRule)
+                    if (!IsAttributeRule(UseType, LookupType))
                     {
                         throw new NotImplementedException();
                     }

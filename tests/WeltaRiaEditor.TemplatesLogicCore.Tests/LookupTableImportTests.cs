@@ -4,6 +4,7 @@ using System.IO;
 using System.Linq;
 using System.Runtime.Remoting.Messaging;
 using System.Runtime.Remoting.Proxies;
+using TormeVex.NameValue;
 using WeltaRiaEditor.Data;
 using Xunit;
 
@@ -48,6 +49,15 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
                     case "GetRuleLookupTable":
                         result = m_Saved;
                         break;
+                    case "GetRuleLookupAttributeRecordList":
+                        // a drawing parameter table as 274 loads it: that table has no lookup type column
+                        var table = new RuleLookupAttrRecordList();
+                        table.ParentLookup = new RuleLookup { ID = 4, Name = "Offsets", UseType = (RuleLookupUseTypes)args[1], LookupType = RuleLookupTypes.DatabaseLookup };
+                        result = table;
+                        break;
+                    case "AddLock":
+                        result = new LockResult { Succeeded = true };
+                        break;
                 }
                 return new ReturnMessage(result, args, args.Length, call.LogicalCallContext, call);
             }
@@ -83,6 +93,22 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
             Assert.Equal("1.5", records.Single().AttrValue);
             Assert.Equal(12, manager.ImportedRecords.Single().ID);
             Assert.Equal("Lookup table 12 - Widths was created by importing lookup table 5.", dataAccess.Arg("SaveChangeControlChange", 5));
+        }
+
+        [Fact]
+        public void ADrawingParameterTableIsExportedAndImportedAsNewThroughTheManagerTheDrawingParameterLookupsFormCreates()
+        {
+            var dataAccess = new RecordingDataAccess();
+            var editorDataAccess = (IEditorDataAccess)dataAccess.GetTransparentProxy();
+            var manager = new LookupTableImportExportManager(RuleLookupUseTypes.DrawingParameter, RuleLookupTypes.Dimensional,
+                new PKChangeControl(1, Guid.NewGuid(), "ann", editorDataAccess), Guid.NewGuid(), "ann", editorDataAccess, null, null);
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".xml");
+
+            Assert.Null(manager.ExportLookupTables(new List<NameID> { new NameID { ID = 4, Name = "Offsets" } }, file));
+            Assert.Null(manager.ImportNewLookupTables(new[] { file }));
+
+            Assert.Equal("Offsets", ((RuleLookup)dataAccess.Arg("AddRuleLookupTable", 0)).Name);
+            Assert.Equal(12, manager.ImportedRecords.Single().ID);
         }
 
         [Fact]
