@@ -87,8 +87,9 @@ namespace WeltaRia.ClientApplication.GlobalChanges
                 }
                 // The quote is saved with its preferences' XML (as 293's preference update keeps it).
                 QuotePreferencesHelper.RegenerateQuotePreferencesXml(quote);
-                changedLIMIDList.AddRange(quote.LineItemMasters.Where(line => line.BrandID == brandChanges.Key
-                    && (options.LineItemMastersToChange == null || options.LineItemMastersToChange.Contains(line.LineItemMasterID))).Select(line => line.LineItemMasterID));
+                // The listed lines are the caller's: on an alternate, the lines they were copied from (as the copy's LineItemMastersToCopy).
+                changedLIMIDList.AddRange(quote.LineItemMasters.Where(line => line.BrandID == brandChanges.Key && (options.LineItemMastersToChange == null
+                    || options.LineItemMastersToChange.Contains(line.LineItemMasterID) || options.LineItemMastersToChange.Contains(line.SourceLineItemMaster))).Select(line => line.LineItemMasterID));
             }
             return changedLIMIDList.Count == 0 || UpdatePKStatic.RunUpdatePK(quote, changedLIMIDList, appObject, programmingPoints,
                 keepOverridePrices.KeepDealerPricing, keepOverridePrices.KeepCustomerPricing, false, false, owner);
