@@ -9,7 +9,7 @@ using ZALDETIA.GlobalChanges;
 
 namespace ParadigmPlus.Tests
 {
-    /// <summary>The alternate's save hooks, its quote number, the lines its dialog starts with and the lines its global change reaches.</summary>
+    /// <summary>The alternate's save hooks, its quote number, the lines its dialog starts with and the lines its global change reaches; the copy's PK checks.</summary>
     public partial class Form1Tests
     {
         [Fact]
@@ -43,7 +43,6 @@ namespace ParadigmPlus.Tests
             InDialog<FormAlternateQuote>(() => m_oForm.OnCreateAlternateWithOptions(oQuote.QuotationID, null),
                 oDialog => Assert.Equal("2 Casement", ((CheckedListBox)oDialog.Controls["Lines"]).CheckedItems.Cast<object>().Single().ToString()));
         }
-    
 
         [Fact]
         public void AnAlternatesGlobalChangeRunsTheCopiesOfTheLinesItsOptionsName()
@@ -51,13 +50,7 @@ namespace ParadigmPlus.Tests
             clsQuotation oQuote = SaveQuoteWithLines("Windows");
             oQuote.LineItemMasters.ForEach(l => l.BrandID = 7);
             Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oQuote, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
-            using (var oConnection = m_oAppObject.LocalDataAccess.GetDBConnection())
-            using (var oCommand = oConnection.CreateCommand())
-            {
-                oCommand.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);"
-                    + "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);";
-                oCommand.ExecuteNonQuery();
-            }
+            InstallPKVersions(Guid.Empty);
             var oChanges = new GlobalChangeOptions { LineItemMastersToChange = new System.Collections.Generic.List<Guid> { oQuote.LineItemMasters[1].LineItemMasterID } };
             oChanges.Changes.Add(7, new GlobalChangeList { new GlobalChange { Name = "Color", ReplacementValue = "White", BrandID = 7 } });
             bool bMade = true;
@@ -67,6 +60,48 @@ namespace ParadigmPlus.Tests
                 oDialog => oDialog.GetType().Name == "MessageBoxForm" ? DialogResult.OK : DialogResult.None);
             Assert.False(bMade);
             Assert.Equal(new[] { "Can't find the configurator entry for this line item." }, seen.Where(s => s != "Quotes"));
+        }
+
+        /// <summary>The local store's PK versions: the configurator's, a row each (none: the tables only).</summary>
+        void InstallPKVersions(Guid gConfiguratorID, params int[] PKVersions)
+        {
+            using (var oConnection = m_oAppObject.LocalDataAccess.GetDBConnection())
+            using (var oCommand = oConnection.CreateCommand())
+            {
+                oCommand.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);"
+                    + "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);"
+                    + "CREATE TABLE BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT);"
+                    + "INSERT INTO Configurators VALUES ('" + gConfiguratorID + "', 1, 'Windows', '', '')";
+                foreach (int iVersion in PKVersions)
+                    oCommand.CommandText += ";INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + gConfiguratorID + "', " + iVersion + ", 0, '')";
+                oCommand.ExecuteNonQuery();
+            }
+        }
+
+        [Fact]
+        public void TheCopyIsRefusedForALineOnAPKVersionNotOnThisMachineOrWhoseConfiguratorHasNone()
+        {
+            Guid gConfigurator = Guid.NewGuid();
+            InstallPKVersions(gConfigurator, 5);
+            clsQuotation oOlder = SaveQuoteWithLines("Windows");
+            oOlder.LineItemMasters[0].ConfiguratorID = gConfigurator;
+            oOlder.LineItemMasters[0].PKVersionNumber = 3;
+            clsQuotation oNone = SaveQuoteWithLines("Doors");
+            oNone.LineItemMasters[0].ConfiguratorID = Guid.NewGuid();
+            foreach (clsQuotation oQuote in new[] { oOlder, oNone })
+                Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oQuote, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
+            long lQuotes = CountLocalQuotes();
+
+            foreach (var oCase in new[] { Tuple.Create(oOlder, "The quote has lines whose PK version is missing."),
+                Tuple.Create(oNone, "The product knowledge of this quote is not on this machine.") })
+            {
+                Guid gCopy = Guid.NewGuid();
+                var seen = MessageBoxCloser.Answer(() => gCopy = m_oForm.OnCopyQuote(oCase.Item1.QuotationID),
+                    oDialog => oDialog.GetType().Name == "MessageBoxForm" ? DialogResult.OK : DialogResult.None);
+                Assert.Equal(Guid.Empty, gCopy);
+                Assert.Equal(new[] { oCase.Item2 }, seen.Where(s => s != "Quotes"));
+            }
+            Assert.Equal(lQuotes, CountLocalQuotes());
         }
     }
 }
