@@ -23,8 +23,8 @@ namespace ZALDETIA.UpdatePK.Tests
             public override void UpdateSpecialOrderOpened(Guid lineItemID, bool status) { }
         }
 
-        [Fact]
-        public void AManufacturersReviewOfASpecialOrderLine_AppliedWithOK_IsReportedAsAnEdit()
+        /// <summary>Runs the test in a client folder whose local store has no PK versions, as a manufacturer's user.</summary>
+        private static void InClientFolder(Action<clsApplicationObject> test)
         {
             string folder = Path.Combine(Path.GetTempPath(), "updatepk" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(folder);
@@ -45,8 +45,28 @@ namespace ZALDETIA.UpdatePK.Tests
                         "CREATE TABLE IF NOT EXISTS Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);";
                     command.ExecuteNonQuery();
                 }
-                clsLineItemMaster line = new clsLineItemMaster(1) { Quantity = 1 };
-                line.LineItems.Add(new clsLineItem { Quantity = 1, SpecialOrderUnit = true, ConfiguratorType = ConfiguratorTypes.WindowAndDoor });
+                test(appObject);
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+            }
+        }
+
+        private static clsLineItemMaster SpecialOrderLine(int number, bool approved)
+        {
+            clsLineItemMaster line = new clsLineItemMaster(number) { Quantity = 1, LastEngineeringTime = new DateTime(2024, 1, 5) };
+            line.LineItems.Add(new clsLineItem { Quantity = 1, SpecialOrderUnit = true, SpecialOrderApproval = approved, ConfiguratorType = ConfiguratorTypes.WindowAndDoor });
+            return line;
+        }
+
+        [Fact]
+        public void AManufacturersReviewOfASpecialOrderLine_AppliedWithOK_IsReportedAsAnEdit()
+        {
+            InClientFolder(appObject =>
+            {
+                clsLineItemMaster line = SpecialOrderLine(1, false);
                 clsQuotation quote = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.Work };
                 quote.LineItemMasters.Add(line);
                 bool edited = false;
@@ -57,12 +77,32 @@ namespace ZALDETIA.UpdatePK.Tests
 
                 Assert.True(edited);
                 Assert.Equal(line.LineItemMasterID, results.LineToSelect);
-            }
-            finally
+            });
+        }
+
+        [Fact]
+        public void AQuoteWithEngineering_IsWorkedOnAgainOnceTheReviewApprovesItsLastSpecialOrderLine()
+        {
+            InClientFolder(appObject =>
             {
-                System.Data.SQLite.SQLiteConnection.ClearAllPools();
-                Directory.Delete(folder, true);
-            }
+                clsQuotation quote = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.WorkingWithEngineering, EngineeringDate = new DateTime(2024, 1, 10) };
+                quote.LineItemMasters.AddRange(new[] { SpecialOrderLine(1, false), SpecialOrderLine(2, false) });
+                foreach (clsLineItemMaster line in new[] { quote.LineItemMasters[1], quote.LineItemMasters[0] })
+                {
+                    Assert.Equal(QuoteStatus.WorkingWithEngineering, quote.Status);
+                    // The review's Approved ticked, then OK.
+                    MessageBoxCloser.Answer(() => new EditItemShared(appObject, new ProgrammingPoints(), null)
+                        .EditItem(quote, line, null, DateTime.Now, false, 0, false, false, false, false, out EditItemSharedResults results), dialog =>
+                        {
+                            foreach (Control control in dialog.Controls)
+                                if (control is CheckBox)
+                                    ((CheckBox)control).Checked = true;
+                            ((Button)dialog.AcceptButton).PerformClick();
+                            return DialogResult.OK;
+                        });
+                }
+                Assert.Equal(QuoteStatus.Work, quote.Status);
+            });
         }
     }
 }
