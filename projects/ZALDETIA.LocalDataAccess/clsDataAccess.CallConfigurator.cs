@@ -55,18 +55,20 @@ namespace ZALDETIA.LocalDataAccess
             return versions;
         }
 
-        /// <summary>The installed version with the ID; null when it is not on this machine.</summary>
+        /// <summary>
+        /// The installed version with the ID; when it is not on this machine an empty one (no version or
+        /// configurator ID), as the server gives it and 016's and 132's callers read it.
+        /// </summary>
         public ConfiguratorStruct GetVersionInfo(Guid VersionID)
         {
             List<ConfiguratorStruct> versions = ReadVersions(" WHERE Versions.VersionID = @VersionID", "@VersionID", VersionID.ToString());
-            return versions.Count == 0 ? null : versions[0];
+            return versions.Count == 0 ? new ConfiguratorStruct() : versions[0];
         }
 
         public ConfiguratorStruct GetVersionInfo(Guid VersionID, ConfiguratorClasses ClassToLoad)
         {
             ConfiguratorStruct version = GetVersionInfo(VersionID);
-            if (version != null)
-                version.ClassToLoad = ClassToLoad;
+            version.ClassToLoad = ClassToLoad;
             return version;
         }
 

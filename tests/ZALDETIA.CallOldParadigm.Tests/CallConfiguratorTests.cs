@@ -216,6 +216,31 @@ namespace ZALDETIA.CallOldParadigm.Tests
         }
 
         [Fact]
+        public void TheBOMOfALineOfAVersionNotOnThisMachineIsMadeOnTheCallersVersion()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            try
+            {
+                CallConfigurator callConfigurator = ConfiguratorOverABrand(folder, pkRoot);
+                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
+                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
+                Guid unit = parameters.LineItemMaster.LineItems[0].LineItemID;
+
+                // The local store finds no such version (an empty one, as the server gives it), so the caller's own version makes the BOM.
+                parameters.LineItemMaster.ConfiguratorVersion = Guid.NewGuid();
+                Assert.Equal("<MultiLevelBOM><LineItem ID=\"" + unit + "\"><Unit ID=\"" + unit + "\" /></LineItem></MultiLevelBOM>", callConfigurator.GenerateBOM(parameters.LineItemMaster));
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
+            }
+        }
+
+        [Fact]
         public void AQuickCodeOfTheBrandsQuickCodeTableMakesItsWindowSetsLine()
         {
             string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
