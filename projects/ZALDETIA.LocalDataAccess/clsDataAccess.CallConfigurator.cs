@@ -148,13 +148,14 @@ namespace ZALDETIA.LocalDataAccess
             return CheckForPKVersion(ConfiguratorID, PKVersion, false, false, new List<int> { BrandID });
         }
 
+        /// <summary>The brands' transformation releases (the rows marked so), as the server lists them.</summary>
         public TransformationPKInfoList GetTransformationPKInfo()
         {
             TransformationPKInfoList result = new TransformationPKInfoList();
             lock (m_oLockObject)
             {
                 using (DbConnection connection = GetDBConnection())
-                using (DbCommand command = Command("SELECT PKVersion, BrandID, IsTransformationRelease, DateReleased FROM TransformationPKInfo", connection, new object[0]))
+                using (DbCommand command = Command("SELECT PKVersion, BrandID, IsTransformationRelease, DateReleased FROM TransformationPKInfo WHERE IsTransformationRelease <> 0", connection, new object[0]))
                 using (DbDataReader reader = command.ExecuteReader())
                 {
                     while (reader.Read())
