@@ -9,6 +9,24 @@ namespace ZALDETIA.CallOldParadigm.Tests
     public class CallConfiguratorParamsTests
     {
         [Fact]
+        public void TheConfiguratorsShipToIsTheQuotesChangedOneElseItsClientRecordElseItsHeadersUnlessModified()
+        {
+            Guid changed = Guid.NewGuid(), record = Guid.NewGuid(), header = Guid.NewGuid();
+            string headerXml = "<QuoteHeaderXML><Shipping><modifyaddress Value=\"{0}\" /><ShippingAddress><shipid Value=\"" + header + "\" /></ShippingAddress></Shipping></QuoteHeaderXML>";
+            clsQuotation quote = new clsQuotation { QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = string.Format(headerXml, "false") },
+                quoteShippingInfo = new QuoteShippingInfo { ClientChangeShippingID = changed, ClientShippingRecordID = record } };
+
+            Assert.Equal(changed, CallConfigurator.GetQuoteClientShippingID(quote));
+            quote.quoteShippingInfo.ClientChangeShippingID = Guid.Empty;
+            Assert.Equal(record, CallConfigurator.GetQuoteClientShippingID(quote));
+            // An overridden address is no client record: the header's ship-to, unless its address was modified.
+            quote.quoteShippingInfo.AddressOverride = true;
+            Assert.Equal(header, CallConfigurator.GetQuoteClientShippingID(quote));
+            quote.QuoteHeader.QuoteHeaderXML = string.Format(headerXml, "true");
+            Assert.Equal(Guid.Empty, CallConfigurator.GetQuoteClientShippingID(quote));
+        }
+
+        [Fact]
         public void NewLineRequestReachesTheConfiguratorAndTakesItsLinesBack()
         {
             CallConfiguratorNewParams request = new CallConfiguratorNewParams { QuickCode = "DH3050", WindowSetID = 12 };
