@@ -55,18 +55,20 @@ namespace ZALDETIA.LocalDataAccess
             return versions;
         }
 
-        /// <summary>The installed version with the ID; null when it is not on this machine.</summary>
+        /// <summary>
+        /// The installed version with the ID; when it is not on this machine an empty one (no version or
+        /// configurator ID), as the server gives it and 016's and 132's callers read it.
+        /// </summary>
         public ConfiguratorStruct GetVersionInfo(Guid VersionID)
         {
             List<ConfiguratorStruct> versions = ReadVersions(" WHERE Versions.VersionID = @VersionID", "@VersionID", VersionID.ToString());
-            return versions.Count == 0 ? null : versions[0];
+            return versions.Count == 0 ? new ConfiguratorStruct() : versions[0];
         }
 
         public ConfiguratorStruct GetVersionInfo(Guid VersionID, ConfiguratorClasses ClassToLoad)
         {
             ConfiguratorStruct version = GetVersionInfo(VersionID);
-            if (version != null)
-                version.ClassToLoad = ClassToLoad;
+            version.ClassToLoad = ClassToLoad;
             return version;
         }
 
@@ -146,13 +148,14 @@ namespace ZALDETIA.LocalDataAccess
             return CheckForPKVersion(ConfiguratorID, PKVersion, false, false, new List<int> { BrandID });
         }
 
+        /// <summary>The brands' transformation releases (the rows marked so), as the server lists them.</summary>
         public TransformationPKInfoList GetTransformationPKInfo()
         {
             TransformationPKInfoList result = new TransformationPKInfoList();
             lock (m_oLockObject)
             {
                 using (DbConnection connection = GetDBConnection())
-                using (DbCommand command = Command("SELECT PKVersion, BrandID, IsTransformationRelease, DateReleased FROM TransformationPKInfo", connection, new object[0]))
+                using (DbCommand command = Command("SELECT PKVersion, BrandID, IsTransformationRelease, DateReleased FROM TransformationPKInfo WHERE IsTransformationRelease <> 0", connection, new object[0]))
                 using (DbDataReader reader = command.ExecuteReader())
                 {
                     while (reader.Read())
