@@ -100,5 +100,50 @@ namespace ZALDETIA.RemoteDataAccessSQL.Tests
             Assert.Equal(HistoryAction.Accepted, m_oHistory.GenerateQuoteHistory(quote, history, history, null).HistoryAction);
             Assert.Equal(HistoryAction.Canceled, m_oHistory.GenerateQuoteHistory(quote, history, history, HistoryAction.Canceled).HistoryAction);
         }
+
+        /// <summary>
+        /// The quote header XML's fields are compared under their paths (a commission line under its
+        /// ID); the fields the quote's own entries already record (ponumber) are not compared again.
+        /// </summary>
+        [Fact]
+        public void HeaderXmlFieldsAreComparedUnderTheirPathsAndRepeatedFieldsAreNot()
+        {
+            const string header = "<QuoteHeaderXML><CreateByEDI>{0}</CreateByEDI><QuoteHeaderData><QuoteHeader><ponumber value=\"{1}\" /><comment value=\"{2}\" />"
+                + "<commission ID=\"1\" SalesRep=\"Ann\" Value=\"{3}\" /><commission ID=\"2\" SalesRep=\"Bob\" Value=\"40\" /></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>";
+            clsQuotation quote = LoadedQuote();
+            quote.QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = string.Format(header, "False", "P1", "Rush", "60") };
+            QuoteHistory checkedOut = m_oHistory.CreateQuoteHistoryXML(quote);
+
+            quote.QuoteHeader.QuoteHeaderXML = string.Format(header, "True", "P2", "Hold", "55");
+            HistoryEntry entry = m_oHistory.GenerateQuoteHistory(quote, m_oHistory.CreateQuoteHistoryXML(quote), checkedOut, null);
+
+            var changes = entry.HistoryEntryDetailHeaderList.SelectMany(h => h.Details.Select(d => d.FieldName + "=" + d.OldValue + ">" + d.NewValue)).ToList();
+            Assert.Equal(new[] { "QuoteHeaderXML:CreateByEDI=False>True", "QuoteHeader:comment=Rush>Hold", "QuoteHeader:commission:Ann=60>55" }, changes);
+        }
+
+        /// <summary>
+        /// A saved quote's deleted line item masters: one Deleted entry for the master and one for
+        /// each of its lines (which the save routes to the line history by their type), none for a
+        /// line numbered below zero unless the configuration asks for them.
+        /// </summary>
+        [Fact]
+        public void DeletedMasterRecordsItselfAndEachLineNumberedFromZero()
+        {
+            clsLineItemMaster master = new clsLineItemMaster { LineItemMasterID = Guid.NewGuid(), NumberForDisplay = 3 };
+            master.LineItems.Add(new clsLineItem { LineItemID = Guid.NewGuid(), Number = 1 });
+            master.LineItems.Add(new clsLineItem { LineItemID = Guid.NewGuid(), Number = -1 });
+            clsQuotation quote = LoadedQuote();
+            quote.LineItemMasterListToDelete.Add(master);
+            Guid quoteHistoryID = Guid.NewGuid();
+
+            List<HistoryEntryLineItem> entries = m_oHistory.GenerateDeletedLineItemMasterHistory(quote, quoteHistoryID).Cast<HistoryEntryLineItem>().ToList();
+
+            Assert.Equal(new[] { LineItemHistoryTypes.LineItemMaster, LineItemHistoryTypes.LineItem }, entries.Select(e => e.LineItemHistoryType).ToArray());
+            Assert.Equal(new[] { master.LineItemMasterID, master.LineItems[0].LineItemID }, entries.Select(e => e.LineItemID).ToArray());
+            Assert.All(entries, e => Assert.Equal(HistoryAction.Deleted, e.HistoryAction));
+            Assert.All(entries, e => Assert.Equal(quoteHistoryID, e.QuoteHistoryID));
+            Assert.Equal(1, entries[1].NewMinorNumber);
+            Assert.Equal(3, entries[1].NewMasterNumber);
+        }
     }
 }
