@@ -562,7 +562,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     }
                 }
 
-                GetFaxQueueSecondary(oFaxQueueData.ID, oConn);
+                oFaxQueueData.FaxQueueSecondaryList = GetFaxQueueSecondary(oFaxQueueData.ID, oConn);
                 oConn.Close();
 
                 #endregion
@@ -702,7 +702,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 oData.EmailAddressFrom = (String)dr["EmailAddressFrom"];
                             }
 
-                            GetFaxQueueSecondary(oData.ID);
+                            oData.FaxQueueSecondaryList = GetFaxQueueSecondary(oData.ID);
 
                             alData.Add(oData);
                         }

@@ -216,10 +216,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				{
 					//A little redundant here, since now we have a LIM specific save.
                     //But perhaps we could map to an intermediate class in the future and call a shared method to make this one step...
-                    if (hel.LineItemHistoryType == LineItemHistoryTypes.BasedOnItem)
+                    if (hel.LineItemHistoryType == LineItemHistoryTypes.LineItem)
                     {
-                        // Lines of type BasedOnItem go to the line-item history table; all other
-                        // deleted lines go to the line-item-master history.
+                        // A deleted line (type LineItem, as the history code makes it) goes to the
+                        // line-item history table; the deleted master goes to the line-item-master history.
                         SaveLineItemHistory(hel, conn, existingQuote.NewQuoteLastModified);
                     }
                     else
