@@ -29,16 +29,19 @@ namespace WeltaRia.WebCommon
         LoadMullValueDisplayName = MullValues,
         LoadQnA_MullValue = MullAnswers,
 
-        // The kinds of option row whose backend names the dealer integration (part 155) writes.
-        Question = 11,
-        QuestionAndAnswer,
-        Prompt,
-        MassPricePrompt,
-        NotationQuestion,
-        ExactDimension,
-        MassPriceAdjustment,
-        PostAnswerQuestion,
-        PostNoQuestion,
-        PostYesQuestion
+        // The names the dealer integration (part 155) reads the same lookups by, as it treats each
+        // kind: the template's and the display names fill the row's answer (a display name the
+        // server lacks drops its row, as a local lookup adds none), the question-and-answer lookups
+        // its backend names, the mull answer (an integer ID) its answer's backend name.
+        Question = Template,
+        QuestionAndAnswer = GrilleAppQnA,
+        Prompt = WindowQnA,
+        MassPricePrompt = WrappingQnA,
+        NotationQuestion = WindowDimensionBackendNames,
+        ExactDimension = WindowSetDimensionBackendNames,
+        PostAnswerQuestion = WindowDimensionDisplayName,
+        PostNoQuestion = WindowSetDimensionDisplayName,
+        PostYesQuestion = MullValues,
+        MassPriceAdjustment = MullAnswers
     }
 }

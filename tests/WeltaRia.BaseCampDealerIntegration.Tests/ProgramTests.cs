@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.IO.Pipes;
+using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using System.Text;
@@ -171,6 +172,36 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
             oStandard.Load(Path.Combine(ProgramFolder, "StandardQuoteSerialization.xml"));
             Assert.Equal("Oak", oStandard.SelectSingleNode("//StandardLineItem/LineItemCustomFields/AdditionalField[FieldName='LineItemField1']/Value").InnerText);
             Assert.Equal("0", oStandard.SelectSingleNode("/StandardQuote/QuoteCustomFields/AdditionalField[FieldName='QuoteCustomTiny2']/Value").InnerText);
+        }
+
+        /// <summary>
+        /// A legacy configurator's line: its window dimension's option row and its display name row, both
+        /// looked up on the server; the server's brand database has no display name (the stand-in serves
+        /// none), so that row is left out, as a local lookup gives no row without one.
+        /// </summary>
+        [Fact]
+        public void ADimensionsDisplayNameTheServerLacksIsLeftOutOfTheLinesOptions()
+        {
+            clsQuotation oQuote = new clsQuotation();
+            oQuote.LoadSerialization(File.ReadAllText(QuoteFile));
+            clsLineItemMaster oMaster = oQuote.LineItemMasters[0];
+            oMaster.ConfiguratorID = new Guid("201891C3-47B7-4B32-926F-68FA57E4834F");
+            Guid gWindow = Guid.NewGuid();
+            oMaster.UnitConfiguration = "<unitconfiguration><windowgroupings><windowgrouping><id Value='" + oMaster.LineItems[0].LineItemID + "'/><windows><window><id Value='" + gWindow
+                + "'/></window></windows></windowgrouping></windowgroupings><windowsets><windowset><id Value='" + Guid.NewGuid() + "'/><wsname Value='WS'/><wsdisplayname Value='Set'/><wsid Value='7'/><windows><window><id Value='" + gWindow
+                + "'/><dimensions><dimension><displayname Value='Width'/><visible Value='true'/><value Value='30'/><id Value='" + Guid.NewGuid() + "'/><currentanswerid Value='" + Guid.NewGuid()
+                + "'/></dimension></dimensions></window></windows></windowset></windowsets></unitconfiguration>";
+            File.WriteAllText(QuoteFile, oQuote.GetSerialization());
+            WriteInputs("IncludeLineItemOptions=\"true\"");
+            new TormeVex.Security.Encryption("<encryption-key>").Encrypt("<BaseCampDealerIntegration><LineItemOptionsConfiguration IncludeQuestionsData='true' IncludeWindowDimensionsData='true' "
+                + "PopulateBackendName='true' LookupDimensionDisplayNameInDB='true'/></BaseCampDealerIntegration>", Path.Combine(m_sClient, QuoteProcessor.BASE_CAMP_DEALER_INTEGRATION_CONFIG_FILE_NAME));
+
+            Assert.Equal("0", Run()[0]);
+
+            XmlDocument oStandard = new XmlDocument();
+            oStandard.Load(Path.Combine(ProgramFolder, "StandardQuoteSerialization.xml"));
+            Assert.Equal(new[] { "Width=30" }, oStandard.SelectNodes("//StandardLineItem/LineItemOptions/LineItemOptionsDatum[starts-with(Question,'Width')]").Cast<XmlElement>()
+                .Select(d => d["Question"].InnerText + "=" + d["Answer"].InnerText));
         }
 
         [Fact]
