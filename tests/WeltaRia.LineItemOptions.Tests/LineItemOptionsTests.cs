@@ -92,6 +92,30 @@ namespace WeltaRia.LineItemOptions.Tests
             Assert.Empty(info.DatabaseInfosFlat);
         }
 
+        /// <summary>
+        /// A unit's templates, with their IDs to be named by the server: each is looked up by its own
+        /// template type but the base product type, which takes the product type's; product configuration 0
+        /// is the standard one, named without a lookup.
+        /// </summary>
+        [Fact]
+        public void TemplatesAreLookedUpByTheirTypeAndTheStandardConfigurationIsNamedAtOnce()
+        {
+            XmlDocument doc = UnitConfiguration();
+            XmlElement templates = doc.CreateElement("templates");
+            foreach (string attribute in new[] { "series=3", "producttype=4", "shape=5", "productconfiguration=0", "baseproducttype=6" })
+                templates.SetAttribute(attribute.Split('=')[0], attribute.Split('=')[1]);
+            doc.SelectSingleNode("//windowset/windows/window").AppendChild(templates);
+            BrandParadigmPlusVersionDatabaseInfo info = new BrandParadigmPlusVersionDatabaseInfo(null, BrandParadigmPlusVersionDatabaseInfoContext.WebService);
+            DataTable table = LineItemOptions.GetLineItemOptionsDataTableForDisconnectedContext();
+
+            LineItemOptions.ProcessLineItemOptions(new List<Guid> { LineItem }, doc,
+                Config("IncludeQuestionsData='true' IncludeSubUnitData='true' IncludeTemplatesData='true' TranslatePKAttributeIDsToNames='true'"), 3, info, table);
+
+            Assert.Equal(new[] { "series=", "producttype=", "shape=", "productconfiguration=Standard", "baseproducttype=" },
+                table.Rows.Cast<DataRow>().Where(r => (string)r["QuestionGroup"] == "Templates").Select(r => r["question"] + "=" + r["answer"]));
+            Assert.Equal(new[] { "1:3", "2:4", "3:5", "2:6" }, info.DatabaseInfosFlat.Select(i => i.TemplateType + ":" + i.IntID));
+        }
+
         [Fact]
         public void MullsOfWindowSetAreExportedWithTheirValueAndPosition()
         {
