@@ -386,7 +386,7 @@ Partial Public Class Pricing_RH_2021
         Dim bIsIncluded As Object = CC_IsSubUnitIncludedGlass(oGlassSU)
         Dim glassSSU, laminated, glasstype, performance As String
         glassSSU = GetQuestionCurrentBackEndValue(oRoot, "Glass", "Glass", True, "")
-        laminated = GetQuestionCurrentBackEndValue(oGlassSU, "Glass", "Laminate Color", True, "")
+        laminated = GetQuestionCurrentBackEndValue(oGlassSU, "Glass", "Laminate Color / Glass Tint", True, "")
         glasstype = GetQuestionCurrentBackEndValue(oGlassSU, "Glass", "Glass Type", True, "")
         performance = GetQuestionCurrentBackEndValue(oRoot, "Performance", "Performance", True, "")
         bIsLooseGlass = CC_IsLooseGlass(oRoot)

@@ -117,4 +117,29 @@ Public Class PricingTests
         Assert.Equal(405.0F, pricing.CustomValue("ReturnCustomGlassTypeAddonPrice", New VSACommon, glass, found))
     End Sub
 
+    <Fact>
+    Public Sub AnImpactGlassWithATintedLaminateTakesTheTintFactor()
+        Using database As New LocalDatabase(
+                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+                "INSERT INTO AttrPricing VALUES (230, 'HK', '-', '-', 20, NULL)",
+                "INSERT INTO AttrPricing VALUES (578, 'Tint', '-', '-', 1.5, NULL)")
+            Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1018", "Pricing_RH_2021", 0), WeltaRia.PKLibrary.Pricing_RH_2021)
+            Dim unit As New Window
+            Answer(unit, "Unit", "Unit Type", "Complete Unit")
+            Answer(unit, "Glass", "Glass", "Dual Pane")
+            Dim glass As New Window
+            DirectCast(unit, AWindow).SubUnits.Add(glass)
+            DirectCast(glass, AWindow).ParentWindow = unit
+            DirectCast(glass, AWindow).Width = 24
+            DirectCast(glass, AWindow).Height = 36
+            Answer(glass, "Glass", "Glass Type", "Laminated")
+            Answer(glass, "Glass", "Laminate Color / Glass Tint", "Gray")
+
+            ' 6 sq ft at 20 is 120, times the tint's 1.5.
+            Dim found As Boolean
+            Assert.Equal(180.0F, pricing.CustomValue("ReturnImpactGlassPrice", New VSACommon With {.DataAccess = database.Open()}, glass, found))
+        End Using
+    End Sub
+
 End Class
