@@ -299,7 +299,7 @@ Partial Public Class CSSharedFunctions
                 Case "Lami43", "Lami43-TE", "Lami56", "Lami56-TE", "Lami57", "Lami57-TE"
                     bIsLaminated = True
             End Select
-            strCustomGlassThickness = GetQuestionCurrentBackEndValue(oSubUnit, "Glass", "Custom Glass Type Thickness", True, "")
+            strCustomGlassThickness = GetQuestionCurrentBackEndValue(oSubUnit, "Glass", "Custom Glass Type Thickness - need for bead sizing", True, "")
             ' The custom thickness, as a number, sorts the sub-unit's glazing. Above 0 and below
             ' 0.5 is single, 0.5 to 1 inclusive is double, and above 1 counts toward
             ' bIsTripleGlazedOrThinner. For example, 0.25 is single, 0.75 is double and 1.125 is

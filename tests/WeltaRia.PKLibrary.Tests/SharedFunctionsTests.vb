@@ -75,4 +75,32 @@ Public Class SharedFunctionsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ACustomGlassOfAVistaLuxeCasementTakesTheBeadOfItsThickness()
+        Using database As New LocalDatabase()
+            Dim windowset As New Windowset With {.Name = "Casement", .DisplayName = "Casement"}
+            Dim oUnit = Unit(windowset, 0, "VistaLuxe Collection")
+            Dim asUnit As AWindow = oUnit
+            Dim tree As New System.Data.DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Casement", 0)
+            asUnit.DataAccess = database.Open()
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            asUnit.PropertyBag = New Hashtable
+            asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit"})
+            asUnit.QuestionGroups("Unit").Questions.Add(New Question With {.BackendName = "Frame Style", .Visible = True, .CurrentAnswer = New Answer With {.BackendName = "Accent"}})
+            Dim glass As New Window
+            Dim asGlass As AWindow = glass
+            asGlass.ParentWindow = oUnit
+            asGlass.Shape = WindowTypes.Rectangle
+            asUnit.SubUnits.Add(glass)
+            asGlass.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Glass"})
+            asGlass.QuestionGroups("Glass").Questions.Add(New Question With {.BackendName = "Custom Glass Type Thickness - need for bead sizing", .Visible = True, .CurrentAnswer = New Answer With {.BackendName = "3/4"}})
+
+            ' A 3/4" custom glass is double glazed: an Accent casement's bead.
+            Assert.Equal("6323", CSSharedFunctions.BOM_GetPartProfile_GlazingBead(oUnit, glass, "", False))
+        End Using
+    End Sub
+
 End Class
