@@ -41,13 +41,13 @@ Partial Public Class CSSharedFunctions
 
                     'ITEM QUESTIONS
                     ValidateAddonPrice(FindQuestion(awinCurr, "Item", "Item Price"))
-                    ' The group and question names are lookup keys. The mixed spellings across
-                    ' neighbouring entries (Add-On, Add-on, Addon, Add) and the shortened names
-                    ' are part of each key, so leave them as written.
+                    ' The group and question names are lookup keys, each the name the filters give
+                    ' the question. The mixed spellings across neighbouring entries (Add-On,
+                    ' Add-on, Addon, Add) and the shortened names are part of those names.
                     ValidateAddonPrice(FindQuestion(awinCurr, "Part", "Part Price"))
                     ValidateAddonPrice(FindQuestion(awinCurr, "Item Information", "Custom Unit Price"))
                     ValidateAddonPrice(FindQuestion(awinCurr, "Display", "Display Unit Add-on"))
-                    ValidateAddonPrice(FindQuestion(awinCurr, "Component Parts", "WoodPart Radius List Add-on"))
+                    ValidateAddonPrice(FindQuestion(awinCurr, "Component Parts", "WoodPart Radius/Geo List Add-on"))
                     ValidateAddonPrice(FindQuestion(awinCurr, "Component Parts", "Custom WoodPart Species List Add-on"))
                     ValidateAddonPrice(FindQuestion(awinCurr, "Component Parts", "Custom WoodPart Species Shipping/Setup List Add-on"))
                     ValidateAddonPrice(FindQuestion(awinCurr, "Component Parts", "Custom Wood Insert List Add-on"))

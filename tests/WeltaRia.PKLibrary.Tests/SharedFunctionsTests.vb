@@ -103,4 +103,18 @@ Public Class SharedFunctionsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AWoodPartsRadiusAddOnIsWrittenAsAPrice()
+        Dim group As New WindowGroup
+        Dim windowset As New Windowset With {.ParentWindowGroup = group}
+        group.WindowSets.Add(windowset)
+        Dim asUnit As AWindow = Unit(windowset, 0, "Classic Series")
+        Dim addOn As New Question With {.BackendName = "WoodPart Radius/Geo List Add-On", .CurrentStringValue = "12.345"}
+        asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Component Parts"})
+        asUnit.QuestionGroups("Component Parts").Questions.Add(addOn)
+
+        CSSharedFunctions.FormatQAFreeText(group)
+        Assert.Equal("$12.35", addOn.CurrentStringValue)
+    End Sub
+
 End Class
