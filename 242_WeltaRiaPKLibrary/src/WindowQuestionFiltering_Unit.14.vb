@@ -291,7 +291,7 @@ Partial Public Class WindowQuestionFiltering_Unit
                                 Else
                                     ' Non-internal users see the approver and comments only once
                                     ' the radius approval is "Yes", and both are locked read-only.
-                                    Dim RadiusApprovalBackEndValue As String = GetQuestionCurrentBackEndValue(SourceWindow, "Component Part", "WoodPart Radius/Geo Approval", False, "")
+                                    Dim RadiusApprovalBackEndValue As String = GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "WoodPart Radius/Geo Approval", False, "")
                                     If RadiusApprovalBackEndValue = "Yes" Then
                                         WoodPartRadiusApprovedBy.Visible = True
                                         WoodPartRadiusApprovedBy.Locked = True

@@ -363,4 +363,21 @@ Public Class QuestionFilteringTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ADealerSeesTheApproverOfAnApprovedWoodPartRadius()
+        Dim filter As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1003", "WindowQuestionFiltering_Unit", 0)
+        Dim unit As New Window
+        Dim asUnit As AWindow = unit
+        asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Component Parts"})
+        For Each question In {"For Radius/Geometric Unit", "WoodPart Radius/Geo Approval"}
+            asUnit.QuestionGroups("Component Parts").Questions.Add(New Question With {.BackendName = question, .Visible = True, .CurrentAnswer = New Answer With {.BackendName = "Yes"}})
+        Next
+        Dim approvedBy As New Question With {.BackendName = "WoodPart Radius/Geo Approved By"}
+        Dim radius As Object() = {unit, asUnit.QuestionGroups("Component Parts").Questions("WoodPart Radius/Geo Approval"), approvedBy, New Question, New Question, New Question}
+
+        ' A user without internal options, the radius approved: the approver shows, locked.
+        filter.GetType().GetMethod("FilterWoodPartRadiusApproval", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(filter, radius)
+        Assert.True(approvedBy.Visible AndAlso approvedBy.Locked)
+    End Sub
+
 End Class
