@@ -219,7 +219,7 @@ Partial Public Class WindowQuestionFiltering_Unit
 				
 				' External users see only an existing "Yes" approval, with approver and comments
 				' locked.
-				ComponentPartApproval = GetQuestionCurrentBackEndValue(SourceWindow, "Component Part", "Aluminum Extrusion Radius Approval", False, "")
+				ComponentPartApproval = GetQuestionCurrentBackEndValue(SourceWindow, "Extrusion Component Parts", "Aluminum Extrusion Radius Approval", False, "")
 				
 				If ComponentPartApproval = "Yes" Then
 					

@@ -185,11 +185,11 @@ Partial Public Class WindowQuestionFiltering_Unit
                                                         End If
                                                     End If
                                                 Else
-                                                    ' This uses the "Component Part" window and False
-                                                    ' rather than the internal path's arguments. It also
+                                                    ' This skips the visibility check the internal path
+                                                    ' makes. It also
                                                     ' requires an exact match on "Not Listed / Custom",
                                                     ' not a substring.
-                                                    Dim CustomProfileBackEndValue As String = GetQuestionCurrentBackEndValue(SourceWindow, "Component Part", "Component Profile", False, "")
+                                                    Dim CustomProfileBackEndValue As String = GetQuestionCurrentBackEndValue(SourceWindow, "Component Parts", "Component Profile", False, "")
                                                     ' Non-internal users see the custom profile,
                                                     ' approver and comments read-only. The approval,
                                                     ' add-on and lead-time questions are not revealed on

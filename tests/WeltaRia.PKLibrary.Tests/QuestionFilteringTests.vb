@@ -380,4 +380,36 @@ Public Class QuestionFilteringTests
         Assert.True(approvedBy.Visible AndAlso approvedBy.Locked)
     End Sub
 
+    <Fact>
+    Public Sub ADealerSeesTheApproverOfACustomWoodPartProfile()
+        Dim filter As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1003", "WindowQuestionFiltering_Unit", 0)
+        Dim unit As New Window
+        Dim asUnit As AWindow = unit
+        asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Component Parts"})
+        asUnit.QuestionGroups("Component Parts").Questions.Add(New Question With {.BackendName = "Component Profile", .Visible = True, .CurrentAnswer = New Answer With {.BackendName = "Not Listed / Custom"}})
+        Dim approvedBy As New Question With {.BackendName = "Custom WoodPart Profile Approved By"}
+        Dim profile As Object() = {unit, asUnit.QuestionGroups("Component Parts").Questions("Component Profile"), New Question, New Question, New Question, approvedBy, New Question, New Question, New Question, New Question, New Question, New Question}
+
+        ' A user without internal options, the profile custom: the approver shows, locked.
+        filter.GetType().GetMethod("FilterCustomWoodPartProfileApproval", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(filter, profile)
+        Assert.True(approvedBy.Visible AndAlso approvedBy.Locked)
+    End Sub
+
+    <Fact>
+    Public Sub ADealerSeesTheApproverOfAnApprovedAluminumExtrusionRadius()
+        Dim filter As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1003", "WindowQuestionFiltering_Unit", 0)
+        Dim unit As New Window
+        Dim asUnit As AWindow = unit
+        asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Extrusion Component Parts"})
+        For Each question In {"Radius", "Aluminum Extrusion Radius Approval"}
+            asUnit.QuestionGroups("Extrusion Component Parts").Questions.Add(New Question With {.BackendName = question, .Visible = True, .CurrentAnswer = New Answer With {.BackendName = "Yes"}})
+        Next
+        Dim approvedBy As New Question With {.BackendName = "Aluminum Extrusion Radius Approved By"}
+        Dim radius As Object() = {unit, asUnit.QuestionGroups("Extrusion Component Parts").Questions("Aluminum Extrusion Radius Approval"), approvedBy, New Question, New Question, New Question}
+
+        ' A user without internal options, the radius approved: the approver shows, locked.
+        filter.GetType().GetMethod("FilterAluminumExtrusionRadiusApproval", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(filter, radius)
+        Assert.True(approvedBy.Visible AndAlso approvedBy.Locked)
+    End Sub
+
 End Class
