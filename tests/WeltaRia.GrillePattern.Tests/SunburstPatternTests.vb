@@ -11,6 +11,10 @@ Public Class SunburstPatternTests
         Dim pane As New Glass With {.DOWidth = radius * 2, .DOHeight = radius, .Width = radius * 2, .Height = radius, .GlassShape = WindowTypes.Half_Circle}
         pane.DOSegments.AddLineSegment(radius * 2, radius, 0, radius)
         pane.DOSegments.Add(New RadiusSegment(radius, radius, radius, CSng(Math.PI), CSng(Math.PI)))
+        Return LoadSunburst(id, pane, spokes)
+    End Function
+
+    Private Shared Function LoadSunburst(id As String, pane As Glass, spokes As Integer) As AGrillePattern
         Return RectanglePatternTests.LoadPattern(id, pane, "Number of Spokes=" & spokes, "Number Of Radius Bars=0", "Lower Rectangle Pattern=No|Yes",
                                                  "Spoke Configuration=Spokes", "Hub Type=None|Open Hub|Closed Hub", "Standard Hub Type=None", "Radius Bar Type=None",
                                                  "Scallop Configuration=None", "Springline Type=None", "Horizontal Bars=None", "Internal Spacers=No|Yes",
@@ -37,6 +41,24 @@ Public Class SunburstPatternTests
             Next
             Assert.Equal(Enumerable.Range(1, size.Spokes).Select(Function(i) Math.Round(180.0 * i / (size.Spokes + 1), 2)), angles.OrderBy(Function(a) a))
         Next
+    End Sub
+
+    <Fact>
+    Public Sub AFrameRadiusPaneReadsItsFrameRadiusDimensionForItsSpokes()
+        ' A 40 by 30 pane: 20 high sides under an arc of radius 25 (the window's "Frame Radius" dimension).
+        Dim pane As New Glass With {.DOWidth = 40, .DOHeight = 30, .Width = 40, .Height = 30, .GlassShape = WindowTypes.Frame_Radius}
+        pane.DOSegments.AddLineSegment(40, 30, 0, 30)
+        pane.DOSegments.AddLineSegment(0, 30, 0, 10)
+        pane.DOSegments.Add(New RadiusSegment(20, 25, 25, CSng(Math.PI + Math.Atan(0.75)), CSng(Math.PI - 2 * Math.Atan(0.75))))
+        pane.DOSegments.AddLineSegment(40, 10, 40, 30)
+        Dim pattern = LoadSunburst("1311", pane, 3)
+        pattern.window.Dimensions.Add(New Dimension With {.BackendName = "Frame Radius", .Value = 25})
+        pattern.ApplyLayout()
+
+        ' Three spokes from the center of the sill: the outer two to the tops of the sides, the middle one up the
+        ' inside radius the frame radius gives (it read the dimension as "FRAME RADIUS", which no window holds).
+        Assert.Equal({"0 10", "20 5.64", "40 10"}, pattern.GrilleBars.OrderBy(Function(b) b.DrawEndX).Select(Function(b) b.DrawEndX & " " & Math.Round(b.DrawEndY, 2)))
+        Assert.All(pattern.GrilleBars, Sub(b) Assert.Equal({20.0F, 30.0F}, {b.DrawStartX, b.DrawStartY}))
     End Sub
 
     <Fact>
