@@ -157,7 +157,7 @@ Partial Public MustInherit Class SunburstBasePattern
                     ' Here the minor radius is reduced by the width-side depth, not the
                     ' height-side depth.
                     .IMnrRadius = Window.Dimensions("Frame Minor Radius").Value - Window.Width + .DOEndX
-                    .AMJR = 2 * Atan((Window.Height / 2 - Window.Dimensions("Frame Minor Radius").Value) / (Window.Width / 2 - Window.Dimensions("Frame Minor Radius").Value))
+                    .AMJR = 2 * Atan((Window.Height / 2 - Window.Dimensions("FRAME MINOR RADIUS").Value) / (Window.Width / 2 - Window.Dimensions("FRAME MINOR RADIUS").Value))
                     ' The major and minor arc angles are in radians and together make a
                     ' quarter turn.
                     .AMNR = PI / 2 - .AMJR
@@ -170,22 +170,22 @@ Partial Public MustInherit Class SunburstBasePattern
                     ' The half chord over the frame radius gives the sine of half the arc
                     ' angle. The diagonal Sqrt((Width/2)² + Height²) must not exceed twice the
                     ' frame radius, or Asin has no real result.
-                    YA = 90 - (180 / PI * Asin(Sqrt((Window.Width / 2) ^ 2 + (Window.Height) ^ 2) / 2 / Window.Dimensions("Frame Radius").Value))
+                    YA = 90 - (180 / PI * Asin(Sqrt((Window.Width / 2) ^ 2 + (Window.Height) ^ 2) / 2 / Window.Dimensions("FRAME RADIUS").Value))
                     ' .XA and .YA place the frame arc centre relative to the window, with YA
                     ' measured from the window top.
-                    .XA = Window.Dimensions("Frame Radius").Value * Sin(((PI / 180) * (YA - XA)))
-                    .YA = Window.Dimensions("Frame Radius").Value * Cos(((PI / 180) * (YA - XA))) - Window.Height
+                    .XA = Window.Dimensions("FRAME RADIUS").Value * Sin(((PI / 180) * (YA - XA)))
+                    .YA = Window.Dimensions("FRAME RADIUS").Value * Cos(((PI / 180) * (YA - XA))) - Window.Height
                     .IRadius = Sqrt(((.XA + .DOEndX) - Window.Width / 2) ^ 2 + ((.YA + .DOStartY)) ^ 2)
 
                 Case WindowTypes.Six_Sided_Frame_Radius_RightTop
                     Dim XA As Single = 0, YA As Single = 0
-                    .TempSide = Window.Dimensions("Frame Short Side").Value
+                    .TempSide = Window.Dimensions("FRAME SHORT SIDE").Value
                     ' This is the same construction as Frame_Radius, but only the height above
                     ' the short side forms the arched part.
                     XA = 180 / PI * Atan(Window.Width / 2 / (Window.Height - .TempSide))
-                    YA = 90 - (180 / PI * Asin(Sqrt((Window.Width / 2) ^ 2 + (Window.Height - .TempSide) ^ 2) / 2 / Window.Dimensions("Frame Radius").Value))
-                    .XA = Window.Dimensions("Frame Radius").Value * Sin(((PI / 180) * (YA - XA)))
-                    .YA = Window.Dimensions("Frame Radius").Value * Cos(((PI / 180) * (YA - XA))) - Window.Height
+                    YA = 90 - (180 / PI * Asin(Sqrt((Window.Width / 2) ^ 2 + (Window.Height - .TempSide) ^ 2) / 2 / Window.Dimensions("FRAME RADIUS").Value))
+                    .XA = Window.Dimensions("FRAME RADIUS").Value * Sin(((PI / 180) * (YA - XA)))
+                    .YA = Window.Dimensions("FRAME RADIUS").Value * Cos(((PI / 180) * (YA - XA))) - Window.Height
                     .IRadius = Sqrt(.XA ^ 2 + (.YA + .DOEndY) ^ 2)
 
                 ' Unlisted shapes leave the radius fields untouched.

@@ -5,10 +5,10 @@ namespace WeltaRia
 {
     public partial class DimensionList : List<Dimension>
     {
-        /// <summary>The dimension with this back-end name, or null.</summary>
+        /// <summary>The dimension with this back-end name in any case (as QuestionList finds a question), or null.</summary>
         public Dimension this[string BackendName]
         {
-            get { return Find(dimension => dimension.BackendName == BackendName); }
+            get { return Find(dimension => string.Equals(dimension.BackendName, BackendName, System.StringComparison.OrdinalIgnoreCase)); }
         }
 
         /// <summary>Adds the dimensions of other that this list does not hold (by ID).</summary>
