@@ -9,8 +9,7 @@ namespace WeltaRia
         Cancelled,
         Error,
         UserClosed,
-        Switch,
-        DoLineItemMaster,
+        DoLineItemMaster = 7,
         FailureOrCanceled,
         // A configuration the user accepted: 172 sets Accepted or Success and reads ReturnData or Success for it.
         Finished = Success,
@@ -19,6 +18,8 @@ namespace WeltaRia
         Accepted = Finished,
         Cancel = Cancelled,
         Fail = Error,
+        // 172 asks its caller for another configurator with Switch (a new line) or SwitchConfigurators (an edit); 016 reads that as ReturnToCaller.
+        Switch = ReturnToCaller,
         SwitchConfigurators = Switch,
     }
 }
