@@ -991,7 +991,7 @@ namespace ZALDETIA.CallOldParadigm
                                                     SpecialOrder
                                                   );
             }
-            else if (!returnVal && oIM != null)
+            else if (returnVal && oIM != null)
             {
                 UpdateLIs(oIM, gClientID);
                 if (m_oQuote != null)
