@@ -105,6 +105,16 @@ namespace TormeVex.Tests
         }
 
         [Fact]
+        public void PurchasedParts_APartiallyReceivedPartIsThePartialStatePurchaseLibMerges()
+        {
+            // 284's order window and 283's receiving scan set and read a part PartiallyReceived; 284's PurchaseLib merges it as ReceivePartial.
+            Scheduling.PurchasedPartStatusEnum status = Scheduling.PurchasedPartStatusEnum.PartiallyReceived;
+
+            Assert.True(status == Scheduling.PurchasedPartStatusEnum.ReceivePartial);
+            Assert.Equal((37, 44), ((int)Scheduling.PurchasedPartStatusEnum.Received, (int)Scheduling.PurchasedPartStatusEnum.Void));
+        }
+
+        [Fact]
         public void ServiceOrders_016sLatestPKRepricingTakesTheServiceOrderType()
         {
             // 016 re-prices a service order's line on the latest PK when the quote's type is Service; 166 makes ServiceOrder.

@@ -40,8 +40,11 @@ namespace TormeVex.Scheduling
         PartiallyReceived,
         PartiallyReceivedClosed,
         Pending,
-        ReceivePartial,
-        Received,
+        // 284's purchased part is partially received under both names (its order window sets PartiallyReceived, its
+        // PurchaseLib merges ReceivePartial) and 283's receiving scan reads the stored state as PartiallyReceived: one state
+        // (the later values keep theirs).
+        ReceivePartial = PartiallyReceived,
+        Received = Pending + 2,
         ReceivedClosed,
         Rejected,
         Requested,
