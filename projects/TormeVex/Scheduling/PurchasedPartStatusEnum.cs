@@ -38,12 +38,12 @@ namespace TormeVex.Scheduling
         PartialReceipt,
         PartialReceived,
         PartiallyReceived,
-        PartiallyReceivedClosed,
-        Pending,
         // 284's purchased part is partially received under both names (its order window sets PartiallyReceived, its
         // PurchaseLib merges ReceivePartial) and 283's receiving scan reads the stored state as PartiallyReceived: one state
-        // (the later values keep theirs).
+        // (the later values keep theirs; in this order Mono prints it as PartiallyReceived).
         ReceivePartial = PartiallyReceived,
+        PartiallyReceivedClosed = PartiallyReceived + 1,
+        Pending,
         Received = Pending + 2,
         ReceivedClosed,
         Rejected,
