@@ -115,6 +115,17 @@ namespace TormeVex.Tests
         }
 
         [Fact]
+        public void MeasurementTypes_016sDefaultBackendCrossesAsTheImperialOne236Compares()
+        {
+            // 016 hands the configurator its backend as a number (United_States_Inches by default); 140's data access falls back to it and 236 tests for Imperial.
+            ManufacturerMeasurementTypes backend = (ManufacturerMeasurementTypes)Convert.ToInt32(ManufacturerMeasurementTypes.United_States_Inches);
+
+            Assert.True(backend == ManufacturerMeasurementTypes.Imperial);
+            Assert.Equal(new[] { 1, 1 }, new[] { (int)ManufacturerMeasurementTypes.ImperialVeronaType, (int)ManufacturerMeasurementTypes.InchModeStandard });
+            Assert.Equal((5, 8), ((int)ManufacturerMeasurementTypes.English, (int)ManufacturerMeasurementTypes.Fraction));
+        }
+
+        [Fact]
         public void ServiceOrders_016sLatestPKRepricingTakesTheServiceOrderType()
         {
             // 016 re-prices a service order's line on the latest PK when the quote's type is Service; 166 makes ServiceOrder.
