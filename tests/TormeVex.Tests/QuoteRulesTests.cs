@@ -126,6 +126,16 @@ namespace TormeVex.Tests
         }
 
         [Fact]
+        public void QuestionTypes_TheEditorsStoredTypesAreTheOnesTheConfiguratorCompares()
+        {
+            // 273's editor stores a question's type as 0-3 (MultiChoiceNumeric, FreeNumeric, FreeText, MultiChoiceText); 140 reads the number back, 019 and 261 compare these names.
+            WeltaRia.QuestionTypes[] read = new[] { 0, 1, 2, 3 }.Select(stored => (WeltaRia.QuestionTypes)Convert.ToInt32(stored)).ToArray();
+
+            Assert.Equal(new[] { WeltaRia.QuestionTypes.MultiChoiceNumeric, WeltaRia.QuestionTypes.FreeNumeric, WeltaRia.QuestionTypes.FreeText, WeltaRia.QuestionTypes.MultiChoiceText }, read);
+            Assert.Equal((22, 131), ((int)WeltaRia.QuestionTypes.Answer, (int)WeltaRia.QuestionTypes.YN));
+        }
+
+        [Fact]
         public void ServiceOrders_016sLatestPKRepricingTakesTheServiceOrderType()
         {
             // 016 re-prices a service order's line on the latest PK when the quote's type is Service; 166 makes ServiceOrder.

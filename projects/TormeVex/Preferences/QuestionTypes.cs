@@ -20,11 +20,7 @@ namespace WeltaRia
         ImageQuestion,
         NumberQuestion,
         PickListQuestion,
-        MultiChoiceNumeric,
-        FreeNumeric,
-        FreeText,
-        MultiChoiceText,
-        Answer,
+        Answer = PickListQuestion + 5,
         AnswerGrid,
         AutoFillList,
         BinaryList,
@@ -174,5 +170,11 @@ namespace WeltaRia
         single_choice = SingleChoice,
         Text = TEXT,
         YN = Yes_No,
+        // The stored types 0-3 under the names the editor (273) reads and writes them by, which the configurator's mull
+        // questions (019) and the PK libraries' free text checks (261, 265) compare; the other names keep their numbers.
+        MultiChoiceNumeric = PickList,
+        FreeNumeric = MultiPickList,
+        FreeText = Numeric,
+        MultiChoiceText = TextBox,
     }
 }
