@@ -105,6 +105,37 @@ namespace TormeVex.Tests
         }
 
         [Fact]
+        public void PurchasedParts_APartiallyReceivedPartIsThePartialStatePurchaseLibMerges()
+        {
+            // 284's order window and 283's receiving scan set and read a part PartiallyReceived; 284's PurchaseLib merges it as ReceivePartial.
+            Scheduling.PurchasedPartStatusEnum status = Scheduling.PurchasedPartStatusEnum.PartiallyReceived;
+
+            Assert.True(status == Scheduling.PurchasedPartStatusEnum.ReceivePartial);
+            Assert.Equal((37, 44), ((int)Scheduling.PurchasedPartStatusEnum.Received, (int)Scheduling.PurchasedPartStatusEnum.Void));
+        }
+
+        [Fact]
+        public void MeasurementTypes_016sDefaultBackendCrossesAsTheImperialOne236Compares()
+        {
+            // 016 hands the configurator its backend as a number (United_States_Inches by default); 140's data access falls back to it and 236 tests for Imperial.
+            ManufacturerMeasurementTypes backend = (ManufacturerMeasurementTypes)Convert.ToInt32(ManufacturerMeasurementTypes.United_States_Inches);
+
+            Assert.True(backend == ManufacturerMeasurementTypes.Imperial);
+            Assert.Equal(new[] { 1, 1 }, new[] { (int)ManufacturerMeasurementTypes.ImperialVeronaType, (int)ManufacturerMeasurementTypes.InchModeStandard });
+            Assert.Equal((5, 8), ((int)ManufacturerMeasurementTypes.English, (int)ManufacturerMeasurementTypes.Fraction));
+        }
+
+        [Fact]
+        public void QuestionTypes_TheEditorsStoredTypesAreTheOnesTheConfiguratorCompares()
+        {
+            // 273's editor stores a question's type as 0-3 (MultiChoiceNumeric, FreeNumeric, FreeText, MultiChoiceText); 140 reads the number back, 019 and 261 compare these names.
+            WeltaRia.QuestionTypes[] read = new[] { 0, 1, 2, 3 }.Select(stored => (WeltaRia.QuestionTypes)Convert.ToInt32(stored)).ToArray();
+
+            Assert.Equal(new[] { WeltaRia.QuestionTypes.MultiChoiceNumeric, WeltaRia.QuestionTypes.FreeNumeric, WeltaRia.QuestionTypes.FreeText, WeltaRia.QuestionTypes.MultiChoiceText }, read);
+            Assert.Equal((22, 131), ((int)WeltaRia.QuestionTypes.Answer, (int)WeltaRia.QuestionTypes.YN));
+        }
+
+        [Fact]
         public void ServiceOrders_016sLatestPKRepricingTakesTheServiceOrderType()
         {
             // 016 re-prices a service order's line on the latest PK when the quote's type is Service; 166 makes ServiceOrder.
