@@ -3,15 +3,17 @@ namespace WeltaRiaEditor
     public enum EdmlModelTypes
     {
         // The first three are numbered as 025's ModelTypes, the numbers EDMLModels.Type holds.
+        // 026's simple model control checks a new model's name against the library's simple
+        // models (Model); 239's compression and 271's model loader name the two model types
+        // Simple and Complex. Declared in this order, Mono prints 1 and 2 as SimpleModel and
+        // ComplexModel.
         NotSpecified,
-        SimpleModel,
-        ComplexModel,
+        Model = 1,
+        Simple = 1,
+        SimpleModel = 1,
+        Complex = 2,
+        ComplexModel = 2,
         BaseComponent,
-        GenericType,
-        // 026's simple model control checks a new model's name against the library's simple models.
-        Model = SimpleModel,
-        // 239's compression and 271's model loader name the two model types so.
-        Complex = ComplexModel,
-        Simple = SimpleModel
+        GenericType
     }
 }
