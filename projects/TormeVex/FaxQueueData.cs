@@ -6,7 +6,7 @@ namespace TormeVex
     {
         public string FileAndPath { get; set; }
         public string EmailBody { get; set; }
-        public FaxQueueSecondaryList FaxQueueSecondaryList { get; set; }
+        public FaxQueueSecondaryList FaxQueueSecondaryList { get; set; } = new FaxQueueSecondaryList();
 
         public Guid ID { get; set; }
         public byte[] FaxData { get; set; }

@@ -1,6 +1,7 @@
 namespace TormeVex.PerformanceData
 {
-    /// <summary>The timings of one configurator session; each new or edit request starts a fresh one.</summary>
+    /// <summary>The timings of one configurator session; each new or edit request starts a fresh one; 016 hands it to a configurator in its own AppDomain.</summary>
+    [System.Serializable]
     public partial class ConfigurationSessionPerformanceInfo
     {
     }
