@@ -324,8 +324,9 @@ namespace WeltaRia
                             break;
                     }
                     // Read after the switch, so the mirror gets the source mull's final custom
-                    // flag, including the one set for TB.
+                    // flag, including the one set for TB, and its final value.
                     bUseMirrorCustomValue = m.IsCustom;
+                    mirrorvalue = m.Value;
                     if (this.libraryobject != null)
                     {
                         this.libraryobject.BeforeChangeMullType(temp, m, this.oParentWindowGroup, this);

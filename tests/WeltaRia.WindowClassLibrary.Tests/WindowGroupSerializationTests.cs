@@ -144,6 +144,20 @@ namespace WeltaRia.WindowClassLibrary.Tests
         }
 
         [Fact]
+        public void AMirroredMullTakesTheTypedWidthWhenTheMullTypeChanges()
+        {
+            WindowGroup group = MakeGroup(out Windowset set, out Mull mull);
+            Mull other = new Mull(MullOrientations.Vertical) { MullID = Guid.NewGuid(), Value = 2f, Width = 2f, Height = 48f, MullType = MullTypes.MULL };
+            set.mulls.Add(other);
+            mull.Value = 3f; mull.MinValue = 1f; mull.MaxValue = 4f;
+
+            set.SetVerticalMull(mull.MullID, MullTypes.CB, true);
+
+            Assert.Equal(MullTypes.CB, other.MullType);
+            Assert.Equal(3f, other.Width);
+        }
+
+        [Fact]
         public void AMulledUnitsDescriptionsAreSavedUnderTheirOwnNames()
         {
             WindowGroup group = MakeGroup(out Windowset set, out Mull mull);
