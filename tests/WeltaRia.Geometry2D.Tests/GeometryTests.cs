@@ -282,5 +282,30 @@ namespace WeltaRia.Geometry2D.Tests
             Assert.Equal(6, byPoint.Get_width(), 6);
             Assert.Equal(8, byPoint.Get_height(), 6);
         }
+
+        [Fact]
+        public void Picture_shares_an_unvalued_dimension_evenly_among_the_shapes_that_read_it()
+        {
+            // Two lites centred across a 12 wide frame's width: the first at a third, the second at two thirds.
+            var picture = new Picture();
+            Shape left = Rectangle(0, 0, 1, 1), right = Rectangle(0, 0, 1, 1);
+            picture.shape_list.Add(1, left);
+            picture.shape_list.Add(2, right);
+            picture.shape_list.Add(3, Rectangle(0, 0, 12, 6));
+            picture.dimension_list.Add(1, new Dimension(3, 3, 3, 1, 1, 0, 0, double.NaN, double.NaN, 0, 0, 0, picture));
+            foreach (double value in new[] { 3.0, 2, 4 })
+                picture.dimension_list.Add(picture.dimension_list.Count + 1, new Dimension(0, 0, 0, 0, 0, double.NaN, double.NaN, value, double.NaN, 0, 0, 0, picture));
+            foreach (Shape lite in new[] { left, right })
+            {
+                lite.dimension_1_id = 1; lite.dimension_2_id = 2; lite.dimension_3_id = 3; lite.dimension_4_id = 4;
+                lite.position_type = Shape.position_types.centered_by_values;
+            }
+
+            picture.Calculate_shape_positions();
+
+            Near(4, 3, left.Get_center_point());
+            Near(8, 3, right.Get_center_point());
+            Assert.Equal(2, right.Get_width(), 6);
+        }
     }
 }
