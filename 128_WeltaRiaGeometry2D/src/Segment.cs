@@ -924,9 +924,10 @@ namespace WeltaRia.Geometry2D {
 			double point_angle = Calculation.Calculate_angle(Get_center_point(), point);
 			double end = Calculation.Calculate_angle(Get_center_point(), Get_proportional_point(end_index));
 			double start = Calculation.Calculate_angle(Get_center_point(), Get_proportional_point(start_index));
-			// Holds only when the end angle is at or below the start angle, so it gives false for
-			// ranges that cross the wrap point of Calculate_angle.
-			return ((end <= point_angle & point_angle <= start) ? true : false);
+			// A convex arc runs clockwise from its start position, a concave one counterclockwise
+			// (as Get_proportional_point walks it). Either gives false for ranges that cross the
+			// wrap point of Calculate_angle.
+			return (convex_bool ? (end <= point_angle & point_angle <= start) : (start <= point_angle & point_angle <= end));
 
 		}
 

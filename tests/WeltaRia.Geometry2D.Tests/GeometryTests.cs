@@ -92,6 +92,18 @@ namespace WeltaRia.Geometry2D.Tests
         }
 
         [Fact]
+        public void An_arch_top_counts_in_the_shapes_height_and_crossings()
+        {
+            // A 4 by 2 box whose top edge, run from (4,2) back to (0,2), is a half circle bulging up:
+            // counterclockwise along the path, which a concave arc is.
+            var shape = Rectangle(0, 0, 4, 2);
+            shape.segment_list[3] = new Segment(P(4, 2), P(0, 2), Math.PI, false);
+            Assert.Equal(4, shape.Get_height(), 6);
+            Near(2, 2, shape.Get_center_point());
+            Assert.Equal(new[] { 0.0, 4.0 }, Array.ConvertAll(shape.Get_y_coordinate(2, 1, 4, 0, 1), v => Math.Round(v, 6)));
+        }
+
+        [Fact]
         public void Circle_and_half_ellipse_measure_their_lengths()
         {
             Assert.Equal(4 * Math.PI, new Segment(P(1, 1), 2).Get_length(), 9);
