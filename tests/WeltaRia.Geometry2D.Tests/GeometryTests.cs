@@ -296,6 +296,24 @@ namespace WeltaRia.Geometry2D.Tests
         }
 
         [Fact]
+        public void Picture_centres_a_shape_up_a_vertical_dimension_of_the_frame()
+        {
+            // Half the frame's height up its right side (its segment 2) is (12, 3).
+            var picture = new Picture();
+            Shape lite = Rectangle(0, 0, 1, 1);
+            picture.shape_list.Add(1, lite);
+            picture.shape_list.Add(2, Rectangle(0, 0, 12, 6));
+            picture.dimension_list.Add(1, new Dimension(4, 2, 2, 2, 2, 0, 1, double.NaN, 0.5, 0, 0, 0, picture));
+            picture.dimension_list.Add(2, new Dimension(0, 0, 0, 0, 0, double.NaN, double.NaN, 2, double.NaN, 0, 0, 0, picture));
+            lite.dimension_1_id = 1; lite.dimension_2_id = 2; lite.dimension_3_id = 2;
+            lite.position_type = Shape.position_types.centered_by_dimension;
+
+            picture.Calculate_shape_positions();
+
+            Near(12, 3, lite.Get_center_point());
+        }
+
+        [Fact]
         public void Picture_shares_an_unvalued_dimension_evenly_among_the_shapes_that_read_it()
         {
             // Two lites centred across a 12 wide frame's width: the first at a third, the second at two thirds.
