@@ -92,6 +92,18 @@ namespace WeltaRia.Geometry2D.Tests
         }
 
         [Fact]
+        public void An_arch_top_counts_in_the_shapes_height_and_crossings()
+        {
+            // A 4 by 2 box whose top edge, run from (4,2) back to (0,2), is a half circle bulging up:
+            // counterclockwise along the path, which a concave arc is.
+            var shape = Rectangle(0, 0, 4, 2);
+            shape.segment_list[3] = new Segment(P(4, 2), P(0, 2), Math.PI, false);
+            Assert.Equal(4, shape.Get_height(), 6);
+            Near(2, 2, shape.Get_center_point());
+            Assert.Equal(new[] { 0.0, 4.0 }, Array.ConvertAll(shape.Get_y_coordinate(2, 1, 4, 0, 1), v => Math.Round(v, 6)));
+        }
+
+        [Fact]
         public void Circle_and_half_ellipse_measure_their_lengths()
         {
             Assert.Equal(4 * Math.PI, new Segment(P(1, 1), 2).Get_length(), 9);
@@ -281,6 +293,49 @@ namespace WeltaRia.Geometry2D.Tests
             Near(22, 1, byPoint.Get_center_point());
             Assert.Equal(6, byPoint.Get_width(), 6);
             Assert.Equal(8, byPoint.Get_height(), 6);
+        }
+
+        [Fact]
+        public void Picture_centres_a_shape_up_a_vertical_dimension_of_the_frame()
+        {
+            // Half the frame's height up its right side (its segment 2) is (12, 3).
+            var picture = new Picture();
+            Shape lite = Rectangle(0, 0, 1, 1);
+            picture.shape_list.Add(1, lite);
+            picture.shape_list.Add(2, Rectangle(0, 0, 12, 6));
+            picture.dimension_list.Add(1, new Dimension(4, 2, 2, 2, 2, 0, 1, double.NaN, 0.5, 0, 0, 0, picture));
+            picture.dimension_list.Add(2, new Dimension(0, 0, 0, 0, 0, double.NaN, double.NaN, 2, double.NaN, 0, 0, 0, picture));
+            lite.dimension_1_id = 1; lite.dimension_2_id = 2; lite.dimension_3_id = 2;
+            lite.position_type = Shape.position_types.centered_by_dimension;
+
+            picture.Calculate_shape_positions();
+
+            Near(12, 3, lite.Get_center_point());
+        }
+
+        [Fact]
+        public void Picture_shares_an_unvalued_dimension_evenly_among_the_shapes_that_read_it()
+        {
+            // Two lites centred across a 12 wide frame's width: the first at a third, the second at two thirds.
+            var picture = new Picture();
+            Shape left = Rectangle(0, 0, 1, 1), right = Rectangle(0, 0, 1, 1);
+            picture.shape_list.Add(1, left);
+            picture.shape_list.Add(2, right);
+            picture.shape_list.Add(3, Rectangle(0, 0, 12, 6));
+            picture.dimension_list.Add(1, new Dimension(3, 3, 3, 1, 1, 0, 0, double.NaN, double.NaN, 0, 0, 0, picture));
+            foreach (double value in new[] { 3.0, 2, 4 })
+                picture.dimension_list.Add(picture.dimension_list.Count + 1, new Dimension(0, 0, 0, 0, 0, double.NaN, double.NaN, value, double.NaN, 0, 0, 0, picture));
+            foreach (Shape lite in new[] { left, right })
+            {
+                lite.dimension_1_id = 1; lite.dimension_2_id = 2; lite.dimension_3_id = 3; lite.dimension_4_id = 4;
+                lite.position_type = Shape.position_types.centered_by_values;
+            }
+
+            picture.Calculate_shape_positions();
+
+            Near(4, 3, left.Get_center_point());
+            Near(8, 3, right.Get_center_point());
+            Assert.Equal(2, right.Get_width(), 6);
         }
     }
 }
