@@ -304,6 +304,41 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void TheUnitsTabsPasteButtonPutsOneCopiedValueIntoEverySelectedCellAndABlockBelowTheCurrentCell()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables["ItemMasters"].Columns.Add("IsDeleted", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Columns.Add("Status", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Columns.Add("ConversionFactor", typeof(decimal));
+            foreach (string unit in new[] { "EA", "BOX", "FT" })
+                ds.Tables["UnitsOfMeasure"].Rows.Add(1, unit, false, false, true, 1m);
+            using (Form form = new Form())
+            using (UnitsOfMeasureControl units = new UnitsOfMeasureControl { Dock = DockStyle.Fill })
+            {
+                DataGridView grid = Tab(form, units, () => units.Initialize(ds, null, new TrackPointMaintenanceDataAccess(null, null, false), false), "dgvUnitsOfMeasure");
+                ToolStripItem paste = ((ToolStrip)units.Controls.Find("tsUnits", true).Single()).Items["tsbtnPasteUnitOfMeasure"];
+                Func<string, object[]> column = name => ds.Tables["UnitsOfMeasure"].Rows.Cast<DataRow>().Select(r => r[name]).ToArray();
+                grid.ClearSelection();
+                grid.Rows[0].Cells["chConversionFactor"].Selected = true;
+                grid.Rows[2].Cells["chConversionFactor"].Selected = true;
+                Clipboard.SetText("12");
+
+                Assert.Null(MessageBoxCloser.Run(paste.PerformClick));
+
+                Assert.Equal(new object[] { 12m, 1m, 12m }, column("ConversionFactor"));
+
+                grid.ClearSelection();
+                grid.CurrentCell = grid.Rows[1].Cells["chUnitName"];
+                Clipboard.SetText("CASE\t6\r\nPAIR\t2\r\n");
+
+                Assert.Null(MessageBoxCloser.Run(paste.PerformClick));
+
+                Assert.Equal(new object[] { "EA", "CASE", "PAIR" }, column("UnitName"));
+                Assert.Equal(new object[] { 12m, 6m, 2m }, column("ConversionFactor"));
+            }
+        }
+
+        [Fact]
         public void ASavedChangeListReadsBackWithEachItemsChanges()
         {
             InventoryChangeList changes = new InventoryChangeList();
