@@ -243,6 +243,41 @@ namespace ZALDETIA.WorkflowProject.Tests
         }
 
         [Fact]
+        public void ViewTaskInfo_ANewStartAcceptedMovesTheTaskAndTheTaskThatFollowsIt()
+        {
+            m_oApp.User.SecurityXML = "<ZALDETIASecurity><WorkflowAdmin value=\"1\" /><WorkflowCanModifyQuote value=\"1\" /></ZALDETIASecurity>";
+            QuoteWFInfo info = Build.Info(Today, 10);
+            QuoteTask a = Build.Task(info, 1, Today, 2, QuoteTaskStatuses.Active);
+            QuoteTask b = Build.Task(info, 2, Today.AddDays(2), 1, QuoteTaskStatuses.Inactive);
+            Build.Link(info, a, b);
+            bool changed = false;
+
+            List<string> dialogs = MessageBoxCloser.Answer(() => changed = Helper().ViewTaskInfo(info, a, false), dialog =>
+            {
+                foreach (DateTimePicker start in Controls(dialog).OfType<DateTimePicker>())
+                    start.Value = Today.AddDays(3);
+                Controls(dialog).OfType<Button>().First(button => button.Text == "OK").PerformClick();
+                return dialog.DialogResult;
+            });
+
+            Assert.True(changed);
+            Assert.Equal(2, dialogs.Count);
+            // A now runs on days 3 and 4, so B, which follows it, moves to day 5.
+            Assert.Equal(new object[] { Today.AddDays(3), 3, Today.AddDays(5), 5 }, new object[] { a.StartDate, a.StartDay, b.StartDate, b.StartDay });
+            Assert.Empty(info.Notifications);
+        }
+
+        private static IEnumerable<Control> Controls(Control parent)
+        {
+            foreach (Control child in parent.Controls)
+            {
+                yield return child;
+                foreach (Control grandChild in Controls(child))
+                    yield return grandChild;
+            }
+        }
+
+        [Fact]
         public void AddAdHocLink_AsksToMoveTheChildToTheDayAfterTheParentEndsAndHoldsItBack()
         {
             QuoteWFInfo info = Build.Info(Today, 10);
