@@ -339,6 +339,29 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void CheckingAUnitsStockFlagClearsItOnlyOnTheOtherUnitsOfTheSameItemMasterAndFixesItsFactorAtOne()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables["ItemMasters"].Columns.Add("IsDeleted", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Columns.Add("Status", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Columns.Add("IsStockUOM", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Columns.Add("ConversionFactor", typeof(decimal));
+            ds.Tables["UnitsOfMeasure"].Rows.Add(1, "EA", false, false, true, true, 1m);
+            ds.Tables["UnitsOfMeasure"].Rows.Add(1, "BOX", false, false, true, false, 12m);
+            ds.Tables["UnitsOfMeasure"].Rows.Add(2, "FT", false, false, true, true, 1m);
+            using (Form form = new Form())
+            using (UnitsOfMeasureControl units = new UnitsOfMeasureControl { Dock = DockStyle.Fill })
+            {
+                DataGridView grid = Tab(form, units, () => units.Initialize(ds, null, new TrackPointMaintenanceDataAccess(null, null, false), false), "dgvUnitsOfMeasure");
+
+                grid.Rows[1].Cells["chIsStockUOM"].Value = true;
+
+                Assert.Equal(new object[] { false, true, true }, ds.Tables["UnitsOfMeasure"].Rows.Cast<DataRow>().Select(r => r["IsStockUOM"]).ToArray());
+                Assert.Equal(1m, ds.Tables["UnitsOfMeasure"].Rows[1]["ConversionFactor"]);
+            }
+        }
+
+        [Fact]
         public void ASavedChangeListReadsBackWithEachItemsChanges()
         {
             InventoryChangeList changes = new InventoryChangeList();
