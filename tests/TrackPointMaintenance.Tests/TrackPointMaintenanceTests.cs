@@ -143,6 +143,33 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void AChangedVendorNeedsANameAndAMaxPurchaseOrderCostOfAtLeastZeroUnlessItIsDeleted()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables.Add("VendorTerms");
+            DataTable vendors = ds.Tables["Vendors"];
+            vendors.Columns.Add("Name");
+            vendors.Columns.Add("IsDeleted", typeof(bool));
+            vendors.Columns.Add("MaxTotalPurchaseOrderCost");
+            vendors.Rows.Add(1, "", false, "100");
+            vendors.Rows.Add(2, "Acme", null, "-5");
+            vendors.Rows.Add(3, "", true, "-5");
+            using (VendorControl control = new VendorControl())
+            {
+                control.Initialize(ds, new TrackPointMaintenanceDataAccess(Config(), null, false), null);
+                DataTable errors;
+
+                Assert.False(control.AllVendorsValid(out errors));
+                Assert.Equal(new[] { "<Empty>|The name is required.", "Acme|The max total purchase order cost must be a numeric value greater than or equal to zero." },
+                    errors.Rows.Cast<DataRow>().Select(r => r["Identifier"] + "|" + r["ErrorMessage"]).OrderBy(t => t));
+
+                vendors.Rows[0]["Name"] = "Zenith";
+                vendors.Rows[1]["MaxTotalPurchaseOrderCost"] = "0";
+                Assert.True(control.AllVendorsValid(out errors));
+            }
+        }
+
+        [Fact]
         public void TheBranchesTabsAddItemLocationsGivesTheSelectedItemMasterALocationOnlyWhereItHasNone()
         {
             DataSet ds = TrackPointData();
