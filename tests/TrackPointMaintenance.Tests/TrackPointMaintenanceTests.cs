@@ -270,6 +270,28 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void AChangedVendorPartNeedsALocationAVendorAndAVendorPartNumber()
+        {
+            DataSet ds = PartsData();
+            ds.Tables["VendorPartLocations"].Columns.Add("VendorPartNumber");
+            ds.Tables["VendorPartLocations"].Rows.Add(1, 10, 5, "V-1");
+            ds.Tables["VendorPartLocations"].Rows.Add(2, 10, 5, "");
+            using (Form form = new Form())
+            using (VendorPartLocationsControl vendorParts = new VendorPartLocationsControl())
+            {
+                Tab(form, vendorParts, () => vendorParts.Initialize(ds, null, false), "dgvVendorPartLocations");
+                DataTable errors;
+
+                Assert.False(vendorParts.ValidateData(out errors));
+                Assert.Equal("DOOR-2|The following fields are required: location, vendor, and vendor part number. ",
+                    errors.Rows.Cast<DataRow>().Select(r => r["Identifier"] + "|" + r["ErrorMessage"]).Single());
+
+                ds.Tables["VendorPartLocations"].Rows[1]["VendorPartNumber"] = "V-2";
+                Assert.True(vendorParts.ValidateData(out errors));
+            }
+        }
+
+        [Fact]
         public void APartsAvailableDateAfterItsObsoleteDateIsReportedAsSuch()
         {
             DataSet ds = PartsData();
