@@ -237,15 +237,14 @@ namespace TrackPointMaintenance
                 DateTime? EndMfg = dgvParadigmPlusParts.Rows[RowIndex].Cells[chEndMfgDate.Index].Value as DateTime?;
                 DateTime? Obsolete = dgvParadigmPlusParts.Rows[RowIndex].Cells[chObsoleteDate.Index].Value as DateTime?;
 
-                // An edit to the available or end-manufacture date checks available against
-                // end-manufacture. An edit to the obsolete date reaches the next branch, because
-                // available-date edits are already taken here.
+                // The available date is checked against both the end-manufacture and the
+                // obsolete date; each of those against the available date.
                 if (ColumnIndex == chAvailableDate.Index || ColumnIndex == chEndMfgDate.Index)
                 {
                     // Validate the part dates.
                     PartHasValidDates(Available, EndMfg, Obsolete, true, false, ref strErrorMessage);
                 }
-                else if (ColumnIndex == chAvailableDate.Index || ColumnIndex == chObsoleteDate.Index)
+                if (ColumnIndex == chAvailableDate.Index || ColumnIndex == chObsoleteDate.Index)
                 {
                     PartHasValidDates(Available, EndMfg, Obsolete, false, true, ref strErrorMessage);
                 }

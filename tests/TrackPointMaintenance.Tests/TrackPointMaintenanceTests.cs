@@ -303,10 +303,13 @@ namespace TrackPointMaintenance.Tests
             using (Form form = new Form())
             using (ParadigmPlusPartsControl control = new ParadigmPlusPartsControl())
             {
-                DataGridViewCell obsolete = Tab(form, control, () => control.Initialize(ds, new BindingSource(), null, false), "dgvParadigmPlusParts").Rows[0].Cells["chObsoleteDate"];
+                DataGridViewRow row = Tab(form, control, () => control.Initialize(ds, new BindingSource(), null, false), "dgvParadigmPlusParts").Rows[0];
+                DataGridViewCell obsolete = row.Cells["chObsoleteDate"], available = row.Cells["chAvailableDate"];
                 Assert.NotNull(obsolete.FormattedValue);
+                Assert.NotNull(available.FormattedValue);
 
                 Assert.Equal("The available date cannot be after the obsolete date. ", obsolete.ErrorText);
+                Assert.Equal("The available date cannot be after the obsolete date. ", available.ErrorText);
             }
         }
 
