@@ -32,8 +32,8 @@ namespace TrackPointMaintenance
 
             m_bsParentBranches = new BindingSource();
             m_bsParentBranches.DataSource = new DataView(m_dsTrackPoint.Tables["ParentBranches"]); //apply the view, so the child branches have the same default sorting as the parent branches
-            // The Show Inactive button replaces this filter.
-            m_bsParentBranches.Filter = "IsActive = 1";
+            // The Show Inactive button replaces this filter; unchecked, it sets this one again.
+            m_bsParentBranches.Filter = "BranchID <> 0 AND IsActive = 1";
             dgvParentBranches.DataSource = m_bsParentBranches;
 
             // The boneyard columns are hidden but stay bound, so their values are kept.

@@ -126,6 +126,32 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void TheParentBranchesTabOpensOnTheActiveParentBranchesWithoutBranch0AsItsShowInactiveButtonLeavesThem()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables["ItemGroups"].Columns.Add("Name");
+            DataTable parents = ds.Tables["ParentBranches"];
+            parents.Columns.Add("Name");
+            parents.Columns.Add("IsActive", typeof(bool));
+            parents.Rows.Add(0, "(none)", true);
+            parents.Rows.Add(1, "East", true);
+            parents.Rows.Add(2, "West", false);
+            using (Form form = new Form())
+            using (ParentBranchesControl control = new ParentBranchesControl())
+            {
+                DataGridView grid = Tab(form, control, () => control.Initialize(ds, Config(), null), "dgvParentBranches");
+                ToolStripItem showInactive = ((ToolStrip)control.Controls.Find("tsBranches", true).Single()).Items["tsbtnShowInactive"];
+                Func<int[]> shown = () => grid.Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow).Select(r => (int)((DataRowView)r.DataBoundItem)["BranchID"]).ToArray();
+
+                Assert.Equal(new[] { 1 }, shown());
+                showInactive.PerformClick();
+                Assert.Equal(new[] { 1, 2 }, shown());
+                showInactive.PerformClick();
+                Assert.Equal(new[] { 1 }, shown());
+            }
+        }
+
+        [Fact]
         public void AnActiveBranchNeedsANameButAnInactiveOneDoesNot()
         {
             DataSet ds = TrackPointData();
