@@ -126,6 +126,32 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void TheParentBranchesTabOpensOnTheActiveParentBranchesWithoutBranch0AsItsShowInactiveButtonLeavesThem()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables["ItemGroups"].Columns.Add("Name");
+            DataTable parents = ds.Tables["ParentBranches"];
+            parents.Columns.Add("Name");
+            parents.Columns.Add("IsActive", typeof(bool));
+            parents.Rows.Add(0, "(none)", true);
+            parents.Rows.Add(1, "East", true);
+            parents.Rows.Add(2, "West", false);
+            using (Form form = new Form())
+            using (ParentBranchesControl control = new ParentBranchesControl())
+            {
+                DataGridView grid = Tab(form, control, () => control.Initialize(ds, Config(), null), "dgvParentBranches");
+                ToolStripItem showInactive = ((ToolStrip)control.Controls.Find("tsBranches", true).Single()).Items["tsbtnShowInactive"];
+                Func<int[]> shown = () => grid.Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow).Select(r => (int)((DataRowView)r.DataBoundItem)["BranchID"]).ToArray();
+
+                Assert.Equal(new[] { 1 }, shown());
+                showInactive.PerformClick();
+                Assert.Equal(new[] { 1, 2 }, shown());
+                showInactive.PerformClick();
+                Assert.Equal(new[] { 1 }, shown());
+            }
+        }
+
+        [Fact]
         public void AnActiveBranchNeedsANameButAnInactiveOneDoesNot()
         {
             DataSet ds = TrackPointData();
@@ -139,6 +165,33 @@ namespace TrackPointMaintenance.Tests
                 ds.Tables["Branches"].Rows[0]["Name"] = DBNull.Value;
                 Assert.False(control.AllBranchesValid(out errors));
                 Assert.Equal("The name is required.", errors.Rows[0]["ErrorMessage"]);
+            }
+        }
+
+        [Fact]
+        public void AChangedVendorNeedsANameAndAMaxPurchaseOrderCostOfAtLeastZeroUnlessItIsDeleted()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables.Add("VendorTerms");
+            DataTable vendors = ds.Tables["Vendors"];
+            vendors.Columns.Add("Name");
+            vendors.Columns.Add("IsDeleted", typeof(bool));
+            vendors.Columns.Add("MaxTotalPurchaseOrderCost");
+            vendors.Rows.Add(1, "", false, "100");
+            vendors.Rows.Add(2, "Acme", null, "-5");
+            vendors.Rows.Add(3, "", true, "-5");
+            using (VendorControl control = new VendorControl())
+            {
+                control.Initialize(ds, new TrackPointMaintenanceDataAccess(Config(), null, false), null);
+                DataTable errors;
+
+                Assert.False(control.AllVendorsValid(out errors));
+                Assert.Equal(new[] { "<Empty>|The name is required.", "Acme|The max total purchase order cost must be a numeric value greater than or equal to zero." },
+                    errors.Rows.Cast<DataRow>().Select(r => r["Identifier"] + "|" + r["ErrorMessage"]).OrderBy(t => t));
+
+                vendors.Rows[0]["Name"] = "Zenith";
+                vendors.Rows[1]["MaxTotalPurchaseOrderCost"] = "0";
+                Assert.True(control.AllVendorsValid(out errors));
             }
         }
 
@@ -243,6 +296,28 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void AChangedVendorPartNeedsALocationAVendorAndAVendorPartNumber()
+        {
+            DataSet ds = PartsData();
+            ds.Tables["VendorPartLocations"].Columns.Add("VendorPartNumber");
+            ds.Tables["VendorPartLocations"].Rows.Add(1, 10, 5, "V-1");
+            ds.Tables["VendorPartLocations"].Rows.Add(2, 10, 5, "");
+            using (Form form = new Form())
+            using (VendorPartLocationsControl vendorParts = new VendorPartLocationsControl())
+            {
+                Tab(form, vendorParts, () => vendorParts.Initialize(ds, null, false), "dgvVendorPartLocations");
+                DataTable errors;
+
+                Assert.False(vendorParts.ValidateData(out errors));
+                Assert.Equal("DOOR-2|The following fields are required: location, vendor, and vendor part number. ",
+                    errors.Rows.Cast<DataRow>().Select(r => r["Identifier"] + "|" + r["ErrorMessage"]).Single());
+
+                ds.Tables["VendorPartLocations"].Rows[1]["VendorPartNumber"] = "V-2";
+                Assert.True(vendorParts.ValidateData(out errors));
+            }
+        }
+
+        [Fact]
         public void APartsAvailableDateAfterItsObsoleteDateIsReportedAsSuch()
         {
             DataSet ds = PartsData();
@@ -254,10 +329,13 @@ namespace TrackPointMaintenance.Tests
             using (Form form = new Form())
             using (ParadigmPlusPartsControl control = new ParadigmPlusPartsControl())
             {
-                DataGridViewCell obsolete = Tab(form, control, () => control.Initialize(ds, new BindingSource(), null, false), "dgvParadigmPlusParts").Rows[0].Cells["chObsoleteDate"];
+                DataGridViewRow row = Tab(form, control, () => control.Initialize(ds, new BindingSource(), null, false), "dgvParadigmPlusParts").Rows[0];
+                DataGridViewCell obsolete = row.Cells["chObsoleteDate"], available = row.Cells["chAvailableDate"];
                 Assert.NotNull(obsolete.FormattedValue);
+                Assert.NotNull(available.FormattedValue);
 
                 Assert.Equal("The available date cannot be after the obsolete date. ", obsolete.ErrorText);
+                Assert.Equal("The available date cannot be after the obsolete date. ", available.ErrorText);
             }
         }
 
@@ -300,6 +378,64 @@ namespace TrackPointMaintenance.Tests
 
                 // The grid's copy (Mono leaves its text empty): its comma-separated form, no longer the text set before.
                 Assert.Contains("Csv", Clipboard.GetDataObject().GetFormats());
+            }
+        }
+
+        [Fact]
+        public void TheUnitsTabsPasteButtonPutsOneCopiedValueIntoEverySelectedCellAndABlockBelowTheCurrentCell()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables["ItemMasters"].Columns.Add("IsDeleted", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Columns.Add("Status", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Columns.Add("ConversionFactor", typeof(decimal));
+            foreach (string unit in new[] { "EA", "BOX", "FT" })
+                ds.Tables["UnitsOfMeasure"].Rows.Add(1, unit, false, false, true, 1m);
+            using (Form form = new Form())
+            using (UnitsOfMeasureControl units = new UnitsOfMeasureControl { Dock = DockStyle.Fill })
+            {
+                DataGridView grid = Tab(form, units, () => units.Initialize(ds, null, new TrackPointMaintenanceDataAccess(null, null, false), false), "dgvUnitsOfMeasure");
+                ToolStripItem paste = ((ToolStrip)units.Controls.Find("tsUnits", true).Single()).Items["tsbtnPasteUnitOfMeasure"];
+                Func<string, object[]> column = name => ds.Tables["UnitsOfMeasure"].Rows.Cast<DataRow>().Select(r => r[name]).ToArray();
+                grid.ClearSelection();
+                grid.Rows[0].Cells["chConversionFactor"].Selected = true;
+                grid.Rows[2].Cells["chConversionFactor"].Selected = true;
+                Clipboard.SetText("12");
+
+                Assert.Null(MessageBoxCloser.Run(paste.PerformClick));
+
+                Assert.Equal(new object[] { 12m, 1m, 12m }, column("ConversionFactor"));
+
+                grid.ClearSelection();
+                grid.CurrentCell = grid.Rows[1].Cells["chUnitName"];
+                Clipboard.SetText("CASE\t6\r\nPAIR\t2\r\n");
+
+                Assert.Null(MessageBoxCloser.Run(paste.PerformClick));
+
+                Assert.Equal(new object[] { "EA", "CASE", "PAIR" }, column("UnitName"));
+                Assert.Equal(new object[] { 12m, 6m, 2m }, column("ConversionFactor"));
+            }
+        }
+
+        [Fact]
+        public void CheckingAUnitsStockFlagClearsItOnlyOnTheOtherUnitsOfTheSameItemMasterAndFixesItsFactorAtOne()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables["ItemMasters"].Columns.Add("IsDeleted", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Columns.Add("Status", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Columns.Add("IsStockUOM", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Columns.Add("ConversionFactor", typeof(decimal));
+            ds.Tables["UnitsOfMeasure"].Rows.Add(1, "EA", false, false, true, true, 1m);
+            ds.Tables["UnitsOfMeasure"].Rows.Add(1, "BOX", false, false, true, false, 12m);
+            ds.Tables["UnitsOfMeasure"].Rows.Add(2, "FT", false, false, true, true, 1m);
+            using (Form form = new Form())
+            using (UnitsOfMeasureControl units = new UnitsOfMeasureControl { Dock = DockStyle.Fill })
+            {
+                DataGridView grid = Tab(form, units, () => units.Initialize(ds, null, new TrackPointMaintenanceDataAccess(null, null, false), false), "dgvUnitsOfMeasure");
+
+                grid.Rows[1].Cells["chIsStockUOM"].Value = true;
+
+                Assert.Equal(new object[] { false, true, true }, ds.Tables["UnitsOfMeasure"].Rows.Cast<DataRow>().Select(r => r["IsStockUOM"]).ToArray());
+                Assert.Equal(1m, ds.Tables["UnitsOfMeasure"].Rows[1]["ConversionFactor"]);
             }
         }
 
