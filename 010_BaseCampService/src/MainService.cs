@@ -609,6 +609,7 @@ namespace BaseCampService
                             m_oRecentLog.Write(AutoloaderExitCodes.CannotConnectToServer, clientConfig);
 
                             //change to check for connection
+                            if (m_oTimerCheckConnected == null) m_oTimerCheckConnected = new System.Threading.Timer(new System.Threading.TimerCallback(CheckConnected), null, -1, -1);
                             m_oTimerCheckConnected.Change(0, m_iCheckConnectedMS);
 
                             m_bStartupEventsComplete = true;

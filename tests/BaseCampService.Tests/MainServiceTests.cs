@@ -110,6 +110,63 @@ namespace BaseCampService.Tests
             Directory.Delete(sAppPath, true);
         }
 
+        /// <summary>
+        /// A service that can't reach the web services in its ten start attempts (every 30 seconds; run here in turn)
+        /// checks the connection from then on, and once the web services answer it starts BaseCampServiceRestarter.exe.
+        /// </summary>
+        [Fact]
+        public void AfterTenFailedStartsTheServiceChecksTheConnectionAndRestartsOnceItIsBack()
+        {
+            string sAppPath = Path.Combine(Path.GetTempPath(), "BaseCampTest" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(Path.Combine(sAppPath, "ServiceLogs"));
+            File.WriteAllText(Path.Combine(sAppPath, "BaseCampAdvancedOptions.xml"), "<BaseCampAdvancedOptions><StartupDelayMinutes>60</StartupDelayMinutes></BaseCampAdvancedOptions>");
+            System.Net.Sockets.TcpListener oFree = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+            oFree.Start();
+            int iPort = ((System.Net.IPEndPoint)oFree.LocalEndpoint).Port;
+            oFree.Stop();
+            File.WriteAllText(Path.Combine(sAppPath, "DevConfig.xml"), "<DevConfig><WebServices>http://127.0.0.1:" + iPort + "/BaseCampServices.asmx</WebServices>"
+                + "<TicksCheckConnected>200</TicksCheckConnected><SuppressAutoUpdate>true</SuppressAutoUpdate></DevConfig>");
+            string sRestarter = Path.Combine(sAppPath, "BaseCampServiceRestarter.exe");
+            File.WriteAllText(sRestarter, "#!/bin/sh\ntouch \"$(dirname \"$0\")/restarted\"\n");
+            System.Diagnostics.Process.Start("chmod", "+x " + sRestarter).WaitForExit();
+
+            MainService oService = new MainService(new LogFile(Path.Combine(Path.Combine(sAppPath, "ServiceLogs"), "error.log")), sAppPath);
+            typeof(ServiceBase).GetMethod("OnStart", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, new object[] { new string[0] });
+            MethodInfo oStartupEvents = typeof(MainService).GetMethod("ProcessStartupEvents", BindingFlags.Instance | BindingFlags.NonPublic);
+            for (int i = 0; i < 10; i++)
+                oStartupEvents.Invoke(oService, new object[] { null });
+
+            // the web services are back
+            System.Net.HttpListener oServer = new System.Net.HttpListener();
+            oServer.Prefixes.Add("http://127.0.0.1:" + iPort + "/");
+            oServer.Start();
+            new Thread(() =>
+            {
+                try
+                {
+                    while (true)
+                    {
+                        System.Net.HttpListenerContext oContext = oServer.GetContext();
+                        byte[] bReply = System.Text.Encoding.UTF8.GetBytes("<IsAliveResponse><IsAlive>true</IsAlive></IsAliveResponse>");
+                        oContext.Response.OutputStream.Write(bReply, 0, bReply.Length);
+                        oContext.Response.Close();
+                    }
+                }
+                catch (Exception)
+                {
+                    // stopped
+                }
+            }) { IsBackground = true }.Start();
+            string sRestarted = Path.Combine(sAppPath, "restarted");
+            for (int i = 0; i < 100 && !File.Exists(sRestarted); i++)
+                Thread.Sleep(100);
+            typeof(ServiceBase).GetMethod("OnStop", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, null);
+            oServer.Stop();
+
+            Assert.True(File.Exists(sRestarted));
+            Directory.Delete(sAppPath, true);
+        }
+
         [Fact]
         public void AutoloaderArgumentsForCurrentClientOnTerminalServer()
         {
