@@ -16,10 +16,11 @@ namespace BaseCampService.Tests
         /// set the Autoloader window; the web services are down (a closed port) and the options let the Autoloader run anyway.
         /// </summary>
         /// <returns>The last Autoloader run that the service wrote to BaseCampInfo.enc.</returns>
-        private static DateTime RunServiceWithAutoloaderWindow(DateTime StartTime, DateTime EndTime, int WaitMS)
+        private static DateTime RunServiceWithAutoloaderWindow(DateTime StartTime, DateTime EndTime, int WaitMS, DateTime LastAutoload = default(DateTime))
         {
             string sAppPath = Path.Combine(Path.GetTempPath(), "BaseCampTest" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(Path.Combine(sAppPath, "ServiceLogs"));
+            new BaseCampAppInfo { LastAutoload = LastAutoload }.WriteConfig(sAppPath + "\\BaseCampInfo.enc");
             File.WriteAllText(Path.Combine(sAppPath, "BaseCampAdvancedOptions.xml"),
                 "<BaseCampAdvancedOptions><StartupDelayMinutes>0</StartupDelayMinutes><RunAutoloaderEvenIfWebServicesDown>true</RunAutoloaderEvenIfWebServicesDown>"
                 + "<AutoloaderStartTime>" + StartTime.ToString("HH:mm:ss") + "</AutoloaderStartTime><AutoloaderEndTime>" + EndTime.ToString("HH:mm:ss")
@@ -31,8 +32,8 @@ namespace BaseCampService.Tests
             MainService oService = new MainService(new LogFile(Path.Combine(Path.Combine(sAppPath, "ServiceLogs"), "error.log")), sAppPath);
             typeof(ServiceBase).GetMethod("OnStart", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, new object[] { new string[0] });
 
-            BaseCampAppInfo oInfo = new BaseCampAppInfo();
-            for (int i = 0; i < WaitMS / 100 && oInfo.LastAutoload == DateTime.MinValue; i++)
+            BaseCampAppInfo oInfo = new BaseCampAppInfo { LastAutoload = LastAutoload };
+            for (int i = 0; i < WaitMS / 100 && oInfo.LastAutoload == LastAutoload; i++)
             {
                 Thread.Sleep(100);
                 try
@@ -76,6 +77,15 @@ namespace BaseCampService.Tests
         {
             DateTime dtNow = DateTime.Now;
             Assert.Equal(DateTime.MinValue, RunServiceWithAutoloaderWindow(dtNow.AddHours(2), dtNow.AddHours(3), 3000));
+        }
+
+        [Fact]
+        public void AutoloaderWaitsItsFrequencyHoursAfterItsLastRun()
+        {
+            // the default frequency: every 3 hours; the last run an hour ago
+            DateTime dtNow = DateTime.Now;
+            DateTime dtLast = dtNow.AddHours(-1);
+            Assert.Equal(dtLast, RunServiceWithAutoloaderWindow(dtNow.AddHours(-1), dtNow.AddHours(1), 3000, dtLast));
         }
 
         /// <summary>
