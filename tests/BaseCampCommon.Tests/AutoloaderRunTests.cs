@@ -66,11 +66,16 @@ namespace BaseCampCommon.Tests
             WriteProgram("Autoloader.exe", 5);
             // an entry older than the 90 days the history keeps, in the log's own format
             File.WriteAllText(Path.Combine(m_sAppPath, "ServiceLogs", "history.log"), DateTime.Now.AddDays(-91).ToString(CultureInfo.InvariantCulture) + "|Client1|demo|old|ErrorOccurred\n");
+            // and one older than the 60 minutes the recent log keeps
+            File.WriteAllText(Path.Combine(m_sAppPath, "ServiceLogs", "recent.log"), DateTime.Now.AddMinutes(-61).ToString(CultureInfo.InvariantCulture) + "|Client1|demo|old|ErrorOccurred\n");
 
             string sHistory = RunAutoloaders();
 
             Assert.Contains("|Client1|demo|" + m_sClient + "\\ParadigmPlus.exe|NoUpdatesNeeded", sHistory);
             Assert.DoesNotContain("|old|", sHistory);
+            string sRecent = File.ReadAllText(Path.Combine(m_sAppPath, "ServiceLogs", "recent.log"));
+            Assert.Contains("|NoUpdatesNeeded", sRecent);
+            Assert.DoesNotContain("|old|", sRecent);
             Assert.True(File.Exists(Path.Combine(m_sClient, "AutoloaderUpdater.exe.args")));
         }
 
