@@ -211,5 +211,20 @@ namespace ZALDETIA.Contacts.Tests
             Assert.Equal(new[] { "20", "27" }, overridden.ProfilePreferenceGroups.Select(p => p.AnswerValue));
             Assert.Equal(2, changes);
         }
+
+        [Fact]
+        public void AContactsSavedProfileShowsOnlyWithinItsDateWindow()
+        {
+            clsApplicationObject app = App("", "CanAssignPricingProfiles,CanOverridePricingProfileValues");
+            foreach (bool active in new[] { true, false })
+            {
+                PricingProfile saved = new PricingProfile { Overridden = true, StartDate = DateTime.Today.AddDays(active ? -1 : -10), EndDate = active ? DateTime.MinValue : DateTime.Today.AddDays(-1) };
+                saved.ProfilePreferenceGroups.Add(new clsPreferences { BrandID = 0, GroupName = "General", Name = "Margin", AnswerValue = "20" });
+                ContactPricingProfileControl control = new ContactPricingProfileControl();
+                control.Initialize(app, new PricingProfiles(), null, saved);
+                Assert.Equal(active, ((CheckBox)control.Controls.Find("ckbOverriddenPricingProfile", true).Single()).Checked);
+                Assert.Equal(active ? 1 : 0, ((DataGridView)control.Controls.Find("grdPreferences", true).Single()).Rows.Count);
+            }
+        }
     }
 }

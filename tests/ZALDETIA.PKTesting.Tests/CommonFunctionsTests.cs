@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Data.Common;
 using System.IO;
+using System.Linq;
 using System.Text;
 using TormeVex;
 using TormeVex.Brands;
@@ -82,6 +83,30 @@ namespace ZALDETIA.PKTesting.Tests
             CommonFunctions.BuildPriceFailMsg(100, 101, ref messages, testing);
             Assert.Equal(1, failures);
             Assert.Contains("Prices do not match", messages.ToString());
+        }
+
+        [Fact]
+        public void TestsFromQuoteLinesTakeTheirVersionAndPricesAndSyncOnlyUnitPrices()
+        {
+            clsLineItemMaster unit = new clsLineItemMaster { NumberForDisplay = 2, ProductKnowledgeVer = 41 };
+            foreach (double price in new[] { 100.004, 50.004 })
+            {
+                clsLineItem line = new clsLineItem { ConfiguratorType = ConfiguratorTypes.Unit, ProductCode = "DH", ListPrice = price, CustomerListPrice = price * 2 };
+                line.PricingModifiers.Add(new clsNameValueVisible("Base", price.ToString()));
+                line.PricingModifiersCustomer.Add(new clsNameValueVisible("Grille", "5"));
+                unit.LineItems.Add(line);
+            }
+            clsLineItemMaster part = new clsLineItemMaster { NumberForDisplay = 3, ProductKnowledgeVer = 41 };
+            part.LineItems.Add(new clsLineItem { ConfiguratorType = ConfiguratorTypes.Part, ProductCode = "P1" });
+
+            PKTestList tests = CommonFunctions.CreatePKTestsFromLineItemMaster(new System.Collections.Generic.List<LineItemMasterWrapper> { new LineItemMasterWrapper(unit, "Q7"), new LineItemMasterWrapper(part, "Q7") }, 9, false, false, true);
+
+            Assert.Equal(new object[] { "Quote: Q7 LineItem: 2", 9, -1, "DH", true, 0, 150.01, 300.02 },
+                new object[] { tests[0].Name, tests[0].PKTestGroupID, tests[0].PKTestID, tests[0].ProductCode, tests[0].SyncPrice, tests[0].PKVersion, tests[0].Price, tests[0].PriceCustomer });
+            Assert.Equal(new[] { "Base 0 1", "Base 1 2" }, tests[0].PriceMods.Select(m => m.ModName + " " + m.ModOrder + " " + m.LineItemNumber));
+            Assert.Equal(new[] { "Grille 0 1", "Grille 1 2" }, tests[0].PriceModsCustomer.Select(m => m.ModName + " " + m.ModOrder + " " + m.LineItemNumber));
+            Assert.False(tests[1].SyncPrice);
+            Assert.Equal(41, CommonFunctions.CreatePKTestsFromLineItemMaster(new System.Collections.Generic.List<LineItemMasterWrapper> { new LineItemMasterWrapper(part, "Q7") }, 9, true, false, false)[0].PKVersion);
         }
     }
 }
