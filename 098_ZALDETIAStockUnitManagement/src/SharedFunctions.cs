@@ -934,11 +934,12 @@ namespace ZALDETIA.StockUnitManagement
                         if (FoundDelta)
                         {
                             // The delta is new minus old and is printed with two decimals. For
-                            // example, 12.50 against 10.00 prints "Increased by 2.50".
+                            // example, 12.50 against 10.00 prints "Increased by 2.50", and 10.00
+                            // against 12.50 "Decreased by 2.50".
                             if (TotalDelta > 0)
                                 oSBSummary.AppendLine("Increased by " + TotalDelta.ToString("F2"));
                             else
-                                oSBSummary.AppendLine("Decreased by " + TotalDelta.ToString("F2"));
+                                oSBSummary.AppendLine("Decreased by " + (-TotalDelta).ToString("F2"));
                         }
                         else
                             oSBSummary.AppendLine("Changed modifers but not total");
