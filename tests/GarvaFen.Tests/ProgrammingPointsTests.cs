@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Data;
 using System.IO;
 using PrineDex;
 using TormeVex;
@@ -103,7 +104,11 @@ namespace GarvaFen.Tests
         {
             public bool Prepay;
             public DateTime Clock;
+            public DataSet Shipping = new DataSet();
+            public string JobSiteRule;
             public override bool GetPrepayStatus(Guid ClientID) { return Prepay; }
+            public override DataSet GetClientShipping(Guid ClientID) { return Shipping; }
+            public override string GetClientExtraField(Guid ClientID, int Field) { return Field == 17 ? JobSiteRule : string.Empty; }
             public override Workflow GetWorkflow(int workflowID) { return new Workflow { WorkflowID = workflowID }; }
             public override DateTime GetServerTime() { return Clock; }
         }
@@ -186,6 +191,37 @@ namespace GarvaFen.Tests
             Assert.Equal("\"1205\",\"3-2\",\"Casement\",\"Frame\",\"F1\",\"Jamb 5\"\"\",\"100\",\"4\",\"2.5\",\"EA\",\"10\",\"10\",\"16\",\"900\",\"600\",\"750\",\"7\",\"6\",", asRows[1]);
             Assert.Equal("\"1205\",\"3-2\",\"Casement\",\"Sash\",\"S1\",\"\",\"200\",\"1\",\"6\",\"EA\",\"6\",\"6\",\"16\",\"900\",\"600\",\"750\",\"7\",\"6\",", asRows[2]);
             Assert.Equal(string.Empty, asRows[3]);
+        }
+
+        [Fact]
+        public void AJobSiteDeliveryChargeGoesToAnotherAddressWhileTheWindowAndPartTotalIsAtMostTheBenchmark()
+        {
+            Server oServer = new Server { JobSiteRule = "5000|150" };
+            oServer.Shipping.Tables.Add().Columns.Add("ID");
+            Guid gOwnAddress = Guid.NewGuid();
+            oServer.Shipping.Tables[0].Rows.Add(gOwnAddress.ToString());
+            clsApplicationObject oAppObject = Manufacturer(oServer, string.Empty);
+            oAppObject.DataAccess = oServer;
+            clsQuotation oQuote = new clsQuotation { QuoteHeader = new clsQuoteHeader() };
+            clsLineItemMaster oLine = new clsLineItemMaster();
+            oLine.LineItems.Add(new clsLineItem { ConfiguratorType = ConfiguratorTypes.WindowAndDoor, DealerExtendedPrice = 3000 });
+            clsLineItem oPart = new clsLineItem { ConfiguratorType = ConfiguratorTypes.Part, DealerExtendedPrice = 2000 };
+            oLine.LineItems.Add(oPart);
+            oLine.LineItems.Add(new clsLineItem { ConfiguratorType = ConfiguratorTypes.CustomLineItem, DealerExtendedPrice = 900 });
+            oQuote.AddLineItemMaster(oLine);
+            Action<Guid> ShipTo = gAddress => m_oPoints.AfterShippingAddressChange(new AfterShippingAddressChangeInfo(oAppObject, oQuote) { ShippingInfo = new QuoteShippingInfo { ClientShippingRecordID = gAddress } });
+
+            ShipTo(Guid.NewGuid());
+            Assert.Equal("Job Site Delivery", Assert.Single(oQuote.SetupCharges).Name);
+            Assert.Equal(150, oQuote.SetupCharges[0].DealerPrice);
+            // Above the benchmark, or back at the client's own address, the charge goes.
+            oPart.DealerExtendedPrice = 2001;
+            ShipTo(Guid.NewGuid());
+            Assert.Empty(oQuote.SetupCharges);
+            oPart.DealerExtendedPrice = 2000;
+            ShipTo(Guid.NewGuid());
+            ShipTo(gOwnAddress);
+            Assert.Empty(oQuote.SetupCharges);
         }
     }
 }
