@@ -452,9 +452,8 @@ namespace SolvaNor
                 XmlNode customQuoteHeader = doc.SelectSingleNode("QuoteHeaderXML/QuoteHeaderData/QuoteHeader/customcontrol/CustomQuoteHeader/EstimatedShipDate");
                 if (customQuoteHeader != null)
                 {
-                    // SetCustomQuoteHeaderInformation writes this value with the invariant
-                    // culture, while this TryParse uses the current culture.
-                    DateTime.TryParse(customQuoteHeader.InnerText, out shipDateFromQuoteHeader);
+                    // Read with the invariant culture it is written with (SetCustomQuoteHeaderInformation).
+                    DateTime.TryParse(customQuoteHeader.InnerText, CultureInfo.InvariantCulture, DateTimeStyles.None, out shipDateFromQuoteHeader);
                 }                        
             }
 

@@ -94,6 +94,27 @@ namespace SolvaNor.Tests
         }
 
         [Fact]
+        public void AChosenShipDateIsKeptWhenTheQuoteIsRecalculatedOnADayFirstMachine()
+        {
+            clsQuotation quote = Quote(2);
+            quote.ExtraFields[9] = Monday.AddHours(10).ToString("G", CultureInfo.InvariantCulture);
+            SolvaNor.SetCustomQuoteHeaderInformation(quote, new ValidShipDateInfo { ShipDate = Monday.AddDays(9), DeliveryDateRange = new List<DateTime>() }, null);
+            CultureInfo culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+            try
+            {
+                // As 044 does on opening a saved quote: the header's date is the current one.
+                System.Threading.Thread.CurrentThread.CurrentCulture = new CultureInfo("en-GB");
+                SolvaNor.CalculateShipDate(quote, new ExcludedDatesList(), new List<ClientDeliveryZone> { WednesdayZone() }, Monday.AddDays(17), SolvaNor.GetEstimatedShipDateFromQuoteHeader(quote), null);
+            }
+            finally
+            {
+                System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+            }
+
+            Assert.Equal(Monday.AddDays(9), SolvaNor.GetEstimatedShipDateFromQuoteHeader(quote));
+        }
+
+        [Fact]
         public void ShipDatePickerAllowsOnlyValidDatesUnlessRushIsOverridden()
         {
             string folder = Path.Combine(Path.GetTempPath(), "solvanor" + Guid.NewGuid().ToString("N"));
