@@ -109,6 +109,7 @@ namespace GarvaFen.Tests
             public override bool GetPrepayStatus(Guid ClientID) { return Prepay; }
             public override DataSet GetClientShipping(Guid ClientID) { return Shipping; }
             public override string GetClientExtraField(Guid ClientID, int Field) { return Field == 17 ? JobSiteRule : string.Empty; }
+            public override List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName) { return new List<Guid> { new Guid(productGroupName.GetHashCode(), 0, 0, new byte[8]) }; }
             public override Workflow GetWorkflow(int workflowID) { return new Workflow { WorkflowID = workflowID }; }
             public override DateTime GetServerTime() { return Clock; }
         }
@@ -222,6 +223,32 @@ namespace GarvaFen.Tests
             ShipTo(Guid.NewGuid());
             ShipTo(gOwnAddress);
             Assert.Empty(oQuote.SetupCharges);
+        }
+
+        [Fact]
+        public void AfterAnUpdatePKTheQuoteTakesTheGroupsSharedByTheMostLinesAndTheFirstOnesBranch()
+        {
+            Server oServer = new Server();
+            clsApplicationObject oAppObject = Manufacturer(oServer, string.Empty);
+            oAppObject.DataAccess = oServer;
+            Func<string[][], List<string>> Update = lineGroups =>
+            {
+                clsQuotation oQuote = new clsQuotation { BaseProductGroups = new List<string> { "Doors", "Patio", "Windows" } };
+                foreach (string[] asGroups in lineGroups)
+                {
+                    clsLineItemMaster oLine = new clsLineItemMaster { LineItemMasterID = Guid.NewGuid() };
+                    oLine.AssociatedProductGroups.AddRange(asGroups);
+                    oQuote.AddLineItemMaster(oLine);
+                }
+                m_oPoints.AfterQuoteUpdatePK(new BeforeAndAfterQuoteUpdatePKInfo(oAppObject, oQuote, false));
+                Assert.Equal(oServer.GetShippingBranchIdsForProductGroup(oQuote.AssociatedProductGroups[0])[0], oQuote.ShippingBranchID);
+                return oQuote.AssociatedProductGroups;
+            };
+
+            Assert.Equal(new[] { "Windows" }, Update(new[] { new[] { "Windows" }, new[] { "Windows", "Doors" } }));
+            Assert.Equal(new[] { "Doors", "Windows" }, Update(new[] { new[] { "Windows", "Doors" }, new[] { "Doors", "Windows" }, new[] { "Patio" } }));
+            // Equal counts over other lines: the groups whose lines are the same as another's.
+            Assert.Equal(new[] { "Patio", "Windows" }, Update(new[] { new[] { "Windows", "Patio" }, new[] { "Windows", "Patio", "Doors" }, new[] { "Doors" } }));
         }
     }
 }
