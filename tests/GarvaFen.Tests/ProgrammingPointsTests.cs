@@ -108,7 +108,8 @@ namespace GarvaFen.Tests
             public string JobSiteRule;
             public override bool GetPrepayStatus(Guid ClientID) { return Prepay; }
             public override DataSet GetClientShipping(Guid ClientID) { return Shipping; }
-            public override string GetClientExtraField(Guid ClientID, int Field) { return Field == 17 ? JobSiteRule : string.Empty; }
+            public override string GetClientExtraField(Guid ClientID, int Field) { return Field == 17 ? JobSiteRule : "field " + Field; }
+            public override ShippingBranch GetShippingBranch(Guid ID) { return null; }
             public override List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName) { return new List<Guid> { new Guid(productGroupName.GetHashCode(), 0, 0, new byte[8]) }; }
             public override Workflow GetWorkflow(int workflowID) { return new Workflow { WorkflowID = workflowID }; }
             public override DateTime GetServerTime() { return Clock; }
@@ -249,6 +250,39 @@ namespace GarvaFen.Tests
             Assert.Equal(new[] { "Doors", "Windows" }, Update(new[] { new[] { "Windows", "Doors" }, new[] { "Doors", "Windows" }, new[] { "Patio" } }));
             // Equal counts over other lines: the groups whose lines are the same as another's.
             Assert.Equal(new[] { "Patio", "Windows" }, Update(new[] { new[] { "Windows", "Patio" }, new[] { "Windows", "Patio", "Doors" }, new[] { "Doors" } }));
+        }
+
+        private const string CustomHeader = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><customcontrol><CustomQuoteHeader>{0}</CustomQuoteHeader></customcontrol></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>";
+
+        [Fact]
+        public void AnOrderedQuoteCarriesItsHeadersDeliveryZoneInExtraField9()
+        {
+            clsApplicationObject oAppObject = Manufacturer(new Server(), string.Empty);
+            clsQuotation oQuote = new clsQuotation { QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = string.Format(CustomHeader, "<DeliveryZone>North</DeliveryZone>") } };
+
+            Assert.True(m_oPoints.BeforeQuoteOrder(new BeforeQuoteOrderParameters(oAppObject, oQuote)));
+            Assert.Equal("North", oQuote.ExtraFields[8]);
+            oQuote.QuoteHeader.QuoteHeaderXML = string.Format(CustomHeader, string.Empty);
+            m_oPoints.BeforeQuoteOrder(new BeforeQuoteOrderParameters(oAppObject, oQuote));
+            Assert.Equal(string.Empty, oQuote.ExtraFields[8]);
+        }
+
+        [Fact]
+        public void ASavedQuoteCarriesTheClientsField5AndItsHeadersValidShipDate()
+        {
+            Server oServer = new Server();
+            clsApplicationObject oAppObject = Manufacturer(oServer, string.Empty);
+            oAppObject.DataAccess = oServer;
+            oAppObject.User.SecurityXML = "<Security><CALRILIN_LeadTime Value=\"1\" /></Security>";
+            clsQuotation oQuote = new clsQuotation { AssociatedProductGroups = new List<string> { "Windows" }, QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = string.Format(CustomHeader, "<EstimatedShipDate>01/14/2026 00:00:00</EstimatedShipDate>") } };
+            oQuote.ShippingBranchID = oServer.GetShippingBranchIdsForProductGroup("Windows")[0];
+
+            Assert.True(m_oPoints.BeforeQuoteSave(new BeforeQuoteSaveParameter(oAppObject, oQuote)));
+            Assert.Equal("field 5", oQuote.ExtraFields[2]);
+            Assert.Equal("01/14/2026 00:00:00", oQuote.ExtraFields[7]);
+            oQuote.QuoteHeader.QuoteHeaderXML = string.Format(CustomHeader, "<EstimatedShipDate>none</EstimatedShipDate>");
+            m_oPoints.BeforeQuoteSave(new BeforeQuoteSaveParameter(oAppObject, oQuote));
+            Assert.Equal(string.Empty, oQuote.ExtraFields[7]);
         }
     }
 }
