@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Data;
 using System.IO;
 using PrineDex;
 using TormeVex;
@@ -103,7 +104,13 @@ namespace GarvaFen.Tests
         {
             public bool Prepay;
             public DateTime Clock;
+            public DataSet Shipping = new DataSet();
+            public string JobSiteRule;
             public override bool GetPrepayStatus(Guid ClientID) { return Prepay; }
+            public override DataSet GetClientShipping(Guid ClientID) { return Shipping; }
+            public override string GetClientExtraField(Guid ClientID, int Field) { return Field == 17 ? JobSiteRule : "field " + Field; }
+            public override ShippingBranch GetShippingBranch(Guid ID) { return null; }
+            public override List<Guid> GetShippingBranchIdsForProductGroup(string productGroupName) { return new List<Guid> { new Guid(productGroupName.GetHashCode(), 0, 0, new byte[8]) }; }
             public override Workflow GetWorkflow(int workflowID) { return new Workflow { WorkflowID = workflowID }; }
             public override DateTime GetServerTime() { return Clock; }
         }
@@ -186,6 +193,96 @@ namespace GarvaFen.Tests
             Assert.Equal("\"1205\",\"3-2\",\"Casement\",\"Frame\",\"F1\",\"Jamb 5\"\"\",\"100\",\"4\",\"2.5\",\"EA\",\"10\",\"10\",\"16\",\"900\",\"600\",\"750\",\"7\",\"6\",", asRows[1]);
             Assert.Equal("\"1205\",\"3-2\",\"Casement\",\"Sash\",\"S1\",\"\",\"200\",\"1\",\"6\",\"EA\",\"6\",\"6\",\"16\",\"900\",\"600\",\"750\",\"7\",\"6\",", asRows[2]);
             Assert.Equal(string.Empty, asRows[3]);
+        }
+
+        [Fact]
+        public void AJobSiteDeliveryChargeGoesToAnotherAddressWhileTheWindowAndPartTotalIsAtMostTheBenchmark()
+        {
+            Server oServer = new Server { JobSiteRule = "5000|150" };
+            oServer.Shipping.Tables.Add().Columns.Add("ID");
+            Guid gOwnAddress = Guid.NewGuid();
+            oServer.Shipping.Tables[0].Rows.Add(gOwnAddress.ToString());
+            clsApplicationObject oAppObject = Manufacturer(oServer, string.Empty);
+            oAppObject.DataAccess = oServer;
+            clsQuotation oQuote = new clsQuotation { QuoteHeader = new clsQuoteHeader() };
+            clsLineItemMaster oLine = new clsLineItemMaster();
+            oLine.LineItems.Add(new clsLineItem { ConfiguratorType = ConfiguratorTypes.WindowAndDoor, DealerExtendedPrice = 3000 });
+            clsLineItem oPart = new clsLineItem { ConfiguratorType = ConfiguratorTypes.Part, DealerExtendedPrice = 2000 };
+            oLine.LineItems.Add(oPart);
+            oLine.LineItems.Add(new clsLineItem { ConfiguratorType = ConfiguratorTypes.CustomLineItem, DealerExtendedPrice = 900 });
+            oQuote.AddLineItemMaster(oLine);
+            Action<Guid> ShipTo = gAddress => m_oPoints.AfterShippingAddressChange(new AfterShippingAddressChangeInfo(oAppObject, oQuote) { ShippingInfo = new QuoteShippingInfo { ClientShippingRecordID = gAddress } });
+
+            ShipTo(Guid.NewGuid());
+            Assert.Equal("Job Site Delivery", Assert.Single(oQuote.SetupCharges).Name);
+            Assert.Equal(150, oQuote.SetupCharges[0].DealerPrice);
+            // Above the benchmark, or back at the client's own address, the charge goes.
+            oPart.DealerExtendedPrice = 2001;
+            ShipTo(Guid.NewGuid());
+            Assert.Empty(oQuote.SetupCharges);
+            oPart.DealerExtendedPrice = 2000;
+            ShipTo(Guid.NewGuid());
+            ShipTo(gOwnAddress);
+            Assert.Empty(oQuote.SetupCharges);
+        }
+
+        [Fact]
+        public void AfterAnUpdatePKTheQuoteTakesTheGroupsSharedByTheMostLinesAndTheFirstOnesBranch()
+        {
+            Server oServer = new Server();
+            clsApplicationObject oAppObject = Manufacturer(oServer, string.Empty);
+            oAppObject.DataAccess = oServer;
+            Func<string[][], List<string>> Update = lineGroups =>
+            {
+                clsQuotation oQuote = new clsQuotation { BaseProductGroups = new List<string> { "Doors", "Patio", "Windows" } };
+                foreach (string[] asGroups in lineGroups)
+                {
+                    clsLineItemMaster oLine = new clsLineItemMaster { LineItemMasterID = Guid.NewGuid() };
+                    oLine.AssociatedProductGroups.AddRange(asGroups);
+                    oQuote.AddLineItemMaster(oLine);
+                }
+                m_oPoints.AfterQuoteUpdatePK(new BeforeAndAfterQuoteUpdatePKInfo(oAppObject, oQuote, false));
+                Assert.Equal(oServer.GetShippingBranchIdsForProductGroup(oQuote.AssociatedProductGroups[0])[0], oQuote.ShippingBranchID);
+                return oQuote.AssociatedProductGroups;
+            };
+
+            Assert.Equal(new[] { "Windows" }, Update(new[] { new[] { "Windows" }, new[] { "Windows", "Doors" } }));
+            Assert.Equal(new[] { "Doors", "Windows" }, Update(new[] { new[] { "Windows", "Doors" }, new[] { "Doors", "Windows" }, new[] { "Patio" } }));
+            // Equal counts over other lines: the groups whose lines are the same as another's.
+            Assert.Equal(new[] { "Patio", "Windows" }, Update(new[] { new[] { "Windows", "Patio" }, new[] { "Windows", "Patio", "Doors" }, new[] { "Doors" } }));
+        }
+
+        private const string CustomHeader = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><customcontrol><CustomQuoteHeader>{0}</CustomQuoteHeader></customcontrol></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>";
+
+        [Fact]
+        public void AnOrderedQuoteCarriesItsHeadersDeliveryZoneInExtraField9()
+        {
+            clsApplicationObject oAppObject = Manufacturer(new Server(), string.Empty);
+            clsQuotation oQuote = new clsQuotation { QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = string.Format(CustomHeader, "<DeliveryZone>North</DeliveryZone>") } };
+
+            Assert.True(m_oPoints.BeforeQuoteOrder(new BeforeQuoteOrderParameters(oAppObject, oQuote)));
+            Assert.Equal("North", oQuote.ExtraFields[8]);
+            oQuote.QuoteHeader.QuoteHeaderXML = string.Format(CustomHeader, string.Empty);
+            m_oPoints.BeforeQuoteOrder(new BeforeQuoteOrderParameters(oAppObject, oQuote));
+            Assert.Equal(string.Empty, oQuote.ExtraFields[8]);
+        }
+
+        [Fact]
+        public void ASavedQuoteCarriesTheClientsField5AndItsHeadersValidShipDate()
+        {
+            Server oServer = new Server();
+            clsApplicationObject oAppObject = Manufacturer(oServer, string.Empty);
+            oAppObject.DataAccess = oServer;
+            oAppObject.User.SecurityXML = "<Security><CALRILIN_LeadTime Value=\"1\" /></Security>";
+            clsQuotation oQuote = new clsQuotation { AssociatedProductGroups = new List<string> { "Windows" }, QuoteHeader = new clsQuoteHeader { QuoteHeaderXML = string.Format(CustomHeader, "<EstimatedShipDate>01/14/2026 00:00:00</EstimatedShipDate>") } };
+            oQuote.ShippingBranchID = oServer.GetShippingBranchIdsForProductGroup("Windows")[0];
+
+            Assert.True(m_oPoints.BeforeQuoteSave(new BeforeQuoteSaveParameter(oAppObject, oQuote)));
+            Assert.Equal("field 5", oQuote.ExtraFields[2]);
+            Assert.Equal("01/14/2026 00:00:00", oQuote.ExtraFields[7]);
+            oQuote.QuoteHeader.QuoteHeaderXML = string.Format(CustomHeader, "<EstimatedShipDate>none</EstimatedShipDate>");
+            m_oPoints.BeforeQuoteSave(new BeforeQuoteSaveParameter(oAppObject, oQuote));
+            Assert.Equal(string.Empty, oQuote.ExtraFields[7]);
         }
     }
 }
