@@ -116,4 +116,39 @@ public class AxisAndDataTests
         Assert.Equal(data.GetValue(1, 0), range.GetValue(0, 0));
         Assert.Equal(data.GetValue(2, 2), range.GetValue(1, 2));
     }
+
+    [Fact]
+    public void DataTable_WithItsFirstColumnAsLabel_ChartsTheOtherColumnsAndLabelsTheRowsFromIt()
+    {
+        DataSet set = new DataSet();
+        DataTable table = set.Tables.Add("Sales");
+        table.Columns.Add("Quarter", typeof(string));
+        table.Columns.Add("North", typeof(double));
+        table.Columns.Add("South", typeof(double));
+        table.Rows.Add("Q1", 12.0, 8.0);
+        table.Rows.Add("Q2", 19.0, 11.0);
+
+        ValdezoDataFilter data = new ValdezoDataFilter(new AutoDataSet(set).GetValdezoDataSet(), new ValdezoDataLayout { FirstColumnasLabel = true });
+
+        Assert.Equal(2, data.GetColumnCount());
+        Assert.Equal(new[] { "North", "South" }, new[] { data.GetColumnLabel(0), data.GetColumnLabel(1) });
+        Assert.Equal(new[] { "Q1", "Q2" }, new[] { data.GetRowLabel(0), data.GetRowLabel(1) });
+        Assert.Equal(new[] { 19.0, 11.0 }, new[] { data.GetValue(0, 1), data.GetValue(1, 1) });
+    }
+
+    [Fact]
+    public void LabelFormats_ScaleNumbersAndGiveThemTheirDecimalsAndDatesTheirCustomPattern()
+    {
+        LabelFormat number = new LabelFormat { Decimals = "2", Format = FormatType.Number, MultiNumber = 100 };
+        Assert.Equal(250.0.ToString("N2"), number.DoubleConvert(2.5));
+        Assert.Equal(1234.5.ToString("N2"), number.Convert("12.345"));
+
+        // Decimal drops the fraction and pads to the decimals as digits.
+        LabelFormat whole = new LabelFormat { Decimals = "3", Format = FormatType.Decimal };
+        Assert.Equal("007", whole.DoubleConvert(7.9));
+
+        LabelFormat date = new LabelFormat { Format = FormatType.Custom, CustomFormat = "DateTime|yyyy-MM" };
+        Assert.Equal("2026-04", date.DateTimeConvert(new DateTime(2026, 4, 3)));
+        Assert.Equal(new DateTime(2026, 4, 3).ToString("d"), new LabelFormat { Format = FormatType.ShortDate, Decimals = "2" }.DateTimeConvert(new DateTime(2026, 4, 3)));
+    }
 }
