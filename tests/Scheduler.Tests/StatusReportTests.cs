@@ -8,6 +8,7 @@ using System.Reflection;
 using System.Windows.Forms;
 using TormeVex;
 using TormeVex.Scheduling;
+using QuoteStatus = TormeVex.Quotation.QuoteStatus;
 using Xunit;
 
 namespace ZALDETIA.SchedulerNET.Tests
@@ -39,6 +40,15 @@ namespace ZALDETIA.SchedulerNET.Tests
         public override DataSet StatusReportSearchOnLine(List<int> Statuses, List<Guid> ClientIDs, DateTime CreationStart, DateTime CreationEnd, DateTime OrderDateStart, DateTime OrderDateEnd)
         {
             Writes.Add("work orders of statuses " + string.Join(",", Statuses) + " for " + string.Join(",", ClientIDs.Select(id => Customers.Single(c => c.ClientID == id).ClientName)));
+            DataSet results = new DataSet();
+            results.Tables.Add(StatusRows.Copy());
+            return results;
+        }
+
+        public override DataSet StatusReportSearchOnQuote(List<int> Statuses, List<Guid> ClientIDs, DateTime CreationStart, DateTime CreationEnd, DateTime OrderDateStart, DateTime OrderDateEnd)
+        {
+            Writes.Add("sales orders of statuses " + string.Join(",", Statuses) + " for " + string.Join(",", ClientIDs.Select(id => Customers.Single(c => c.ClientID == id).ClientName))
+                + " ordered " + OrderDateStart.ToString("MM/dd") + "-" + OrderDateEnd.ToString("MM/dd"));
             DataSet results = new DataSet();
             results.Tables.Add(StatusRows.Copy());
             return results;
@@ -92,6 +102,27 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Contains("<Description>Casement 24x48</Description>", data);
             }
             Assert.Equal(new[] { "work orders of statuses " + (int)ScheduledStatus.Scheduled + "," + (int)ScheduledStatus.InProduction + " for Harbor Homes" }, m_oData.Writes);
+        }
+
+        [Fact]
+        public void TheAdvancedStatusReportSearchesTheChosenSalesOrderStatusesOfTheCheckedClientsInTheOrderDateRange()
+        {
+            m_oData.Customers.Add(new Clients { ClientID = Guid.NewGuid(), IntegrationID = "C-7", ClientName = "Harbor Homes" });
+            m_oData.Customers.Add(new Clients { ClientID = Guid.NewGuid(), IntegrationID = "C-9", ClientName = "Lakeside" });
+
+            using (Form report = (Form)m_oWindow.OpenScreen("Reports/Status Report"))
+            {
+                Find<TabControl>(report, "tabMenu").SelectedIndex = 1;
+                ListBox statuses = Find<ListBox>(report, "listStatus");
+                statuses.SetSelected(statuses.Items.IndexOf(QuoteStatus.Accepted.ToString()), true);
+                statuses.SetSelected(statuses.Items.IndexOf(QuoteStatus.Closed.ToString()), true);
+                Find<ListView>(report, "listViewClients").Items[1].Checked = true;
+                Find<CheckBox>(report, "cbxOrderDate").Checked = true;
+                Find<DateTimePicker>(report, "dateOrderDateEnd").Value = new DateTime(2026, 3, 31);
+                Find<DateTimePicker>(report, "dateOrderDateStart").Value = new DateTime(2026, 3, 1);
+                Find<Button>(report, "btnSearch").PerformClick();
+            }
+            Assert.Equal(new[] { "sales orders of statuses " + (int)QuoteStatus.Accepted + "," + (int)QuoteStatus.Closed + " for Lakeside ordered 03/01-03/31" }, m_oData.Writes);
         }
     }
 }
