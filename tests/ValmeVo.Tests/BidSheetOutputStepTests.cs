@@ -82,5 +82,33 @@ namespace ValmeVo.Tests
                 File.Delete(step.FileLocation);
             }
         }
+
+        [Fact]
+        public void BlockSizeRowsAreOnePerSelectedBlockSizeWithTheChosenPriceColumnsAndNotes()
+        {
+            BidSheet sheet = new BidSheet(null, Guid.NewGuid(), new ConfiguratorStruct()) { MaximumConfigurationsAllowed = 10, SelectedDimensionOption = DimensionOptionTypes.BlockSize };
+            sheet.SelectedWindowsets.Add(new BidSheetWindowset { WSID = 1, BrandID = 7, Name = "DH" });
+            sheet.BlockSizes.Add(new BlockSizeAnswer { Name = "24x36", IsSelected = true });
+            sheet.BlockSizes.Add(new BlockSizeAnswer { Name = "30x40" });
+            sheet.BlockSizes.Add(new BlockSizeAnswer { Name = "36x48", IsSelected = true });
+            BidSheetOutputStepViewModel step = new BidSheetOutputStepViewModel(sheet) { FileLocation = Path.GetTempFileName(), IncludeListPrice = true, IncludeCustomerPrice = true, IncludeDefaultsInOutput = true };
+            object Run(string name, params object[] args) => typeof(BidSheetOutputStepViewModel).GetMethod(name, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(step, args);
+            try
+            {
+                Run("GenerateGlobalChangeCombinations");
+                var rows = (List<BidSheetRow>)Run("GetBidSheetPossibleRowsForBlockSize");
+                rows.ForEach(r => { r.FrameWidth = 23.5f; r.DealerPrice = 100; r.ListPrice = 150; r.CustomerPrice = 135.5; r.Notes = "Color"; });
+                Run("WriteBidSheetCsv", rows);
+                Assert.Equal(new[]
+                {
+                    "Unit,Block Size,Frame Width,Frame Height,Dealer Price,List Price,Customer Price,Notes",
+                    "DH,24x36,23.5,0,$100.00,$150.00,$135.50,Color", "DH,36x48,23.5,0,$100.00,$150.00,$135.50,Color"
+                }, File.ReadAllLines(step.FileLocation));
+            }
+            finally
+            {
+                File.Delete(step.FileLocation);
+            }
+        }
     }
 }
