@@ -143,6 +143,21 @@ namespace ResourceScheduling.Tests
         }
 
         [Fact]
+        public void AQuoteAppointmentIsCheckedAgainstTheSkillAndCrewItsServiceNeeds()
+        {
+            AppointmentObject appt = Booked(Tomorrow.AddHours(9), Quote());
+            appt.Service.MaxSkill = 3;
+            appt.Service.MaxCrew = 2;
+            ResourceGroup group = new ResourceGroup { GroupName = "Crew 1", SkillLevel = 2 };
+            group.Contacts.Add(bob);
+            Open(appt, new ResourceSchedulingConfiguration(), group: group);
+
+            Assert.Equal(new[] { string.Join(Environment.NewLine, "The service needs skill level 3; Crew 1 has 2.", "The service needs a crew of 2; Crew 1 has 1.", "Continue anyway?") },
+                         Accept(f => DialogResult.Yes));
+            Assert.Equal(DialogResult.OK, form.DialogResult);
+        }
+
+        [Fact]
         public void QuoteAppointmentShowsTheQuoteAndTheUsersWhoMayServiceIt()
         {
             OnlyUsers points = new OnlyUsers { Allowed = new List<string> { "B" } };
