@@ -108,6 +108,31 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void AShipDateRangeEndingBeforeItStartsIsRefusedAndAShipDateAfterSearchesWithItsOneDate()
+        {
+            Form search = null;
+            List<string> dialogs = MessageBoxCloser.Answer(() => m_oWindow.OpenScreen("Shipping/Work Order Shipping Search"), dialog =>
+            {
+                if (!(dialog is FormSearchShippingWO))
+                    return DialogResult.OK;
+                search = dialog;
+                dialog.BeginInvoke((Action)(() =>
+                {
+                    Find<DateTimePicker>(dialog, "dtPickerFrom").Value = DateTime.Today.AddDays(1);
+                    Find<DateTimePicker>(dialog, "dtPickerTo").Value = DateTime.Today;
+                    Find<Button>(dialog, "btnSearch").PerformClick();
+                    Find<ComboBox>(dialog, "cbxShipDate").SelectedIndex = (int)ShipDateSearchTypes.After;
+                    Find<Button>(dialog, "btnSearch").PerformClick();
+                }));
+                return DialogResult.None;
+            });
+
+            search.Dispose();
+            Assert.Contains("Invalid range of date, please enter a valid date range!", dialogs);
+            Assert.Equal(new[] { "search Received After 1 dates, clients None, zones None" }, m_oData.Writes);
+        }
+
+        [Fact]
         public void AShippingSearchTakingInClientsIsRefusedUntilAClientIsPicked()
         {
             Form search = null;
