@@ -151,4 +151,14 @@ public class AxisAndDataTests
         Assert.Equal("2026-04", date.DateTimeConvert(new DateTime(2026, 4, 3)));
         Assert.Equal(new DateTime(2026, 4, 3).ToString("d"), new LabelFormat { Format = FormatType.ShortDate, Decimals = "2" }.DateTimeConvert(new DateTime(2026, 4, 3)));
     }
+
+    [Fact]
+    public void Layout_WithAMinimumPercentage_RaisesValuesBelowItToTheScalePercentageOfTheMaximum()
+    {
+        ValdezoDataFilter data = new ValdezoDataFilter(new AutoDataSet(new double[,] { { 200, 5, 50 } }).GetValdezoDataSet(), new ValdezoDataLayout(5, 10));
+
+        Assert.Equal(200, data.GetValue(0, 0));
+        Assert.Equal(20, data.GetValue(0, 1), 5);
+        Assert.Equal(50, data.GetValue(0, 2));
+    }
 }
