@@ -111,7 +111,7 @@ namespace TormeVex.Tests
             Scheduling.PurchasedPartStatusEnum status = Scheduling.PurchasedPartStatusEnum.PartiallyReceived;
 
             Assert.True(status == Scheduling.PurchasedPartStatusEnum.ReceivePartial);
-            Assert.Equal((37, 44), ((int)Scheduling.PurchasedPartStatusEnum.Received, (int)Scheduling.PurchasedPartStatusEnum.Void));
+            Assert.Equal(("PartiallyReceived", 44), (status.ToString(), (int)Scheduling.PurchasedPartStatusEnum.Void));
         }
 
         [Fact]

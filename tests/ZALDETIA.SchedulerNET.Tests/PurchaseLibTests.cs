@@ -43,6 +43,38 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal(2, ((PurchasedPart)lines[0]).Quantity);
         }
 
+        /// <summary>The scheduler database's purchased parts of a purchase order, with their stored states.</summary>
+        private class StoredParts : RecordingDataAccess
+        {
+            public DataTable Parts = new DataTable();
+
+            protected override DataTable Query(string procedure, params object[] parameters) { return Parts; }
+        }
+
+        /// <summary>
+        /// A purchase order's parts read back under the states 284 saved them with and 288's views count (1 ordered, 2 received,
+        /// 4 partially received), so a received and a partly received line merge as partly received (they read as Approved and
+        /// Back_Ordered, which the merge passed over).
+        /// </summary>
+        [Fact]
+        public void StoredPartStatesReadBackAsTheStatesTheMergeAndTheViewsTake()
+        {
+            StoredParts data = new StoredParts();
+            foreach (string column in new[] { "PartNumber", "Description", "LineItemID" })
+                data.Parts.Columns.Add(column);
+            data.Parts.Columns.Add("Quantity", typeof(double));
+            data.Parts.Columns.Add("Status", typeof(byte));
+            data.Parts.Rows.Add("A", "Lock", "L1", 2.0, (byte)2);
+            data.Parts.Rows.Add("A", "Lock", "L1", 3.0, (byte)4);
+            data.Parts.Rows.Add("B", "Lock", "L1", 1.0, (byte)1);
+
+            List<PurchasedPart> merged = PurchaseLib.CombineIdenticalPurchasedParts(new TempDataAccess(data).GetPurchasedParts("PO1"));
+
+            Assert.Equal(2, merged.Count);
+            Assert.Equal((PurchasedPartStatusEnum.PartiallyReceived, PurchasedPartStatusEnum.Ordered), (merged[0].Status, merged[1].Status));
+            Assert.Equal(4, (int)merged[0].Status);
+        }
+
         [Fact]
         public void ACancelledLineStaysApartFromAnOpenOne()
         {

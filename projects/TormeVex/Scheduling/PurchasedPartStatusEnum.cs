@@ -2,12 +2,14 @@ namespace TormeVex.Scheduling
 {
     public enum PurchasedPartStatusEnum
     {
-        Accepted,
+        // 284 saves a purchased part's state as its number and 288's views read PurchasedParts' and PartSequences' STATUS as
+        // 0 (none purchased), 1 (ordered), 2 (received) or 4 (partially received); the other names keep theirs or follow Void.
+        Accepted = Void + 1,
         Active,
         Approved,
         BackOrderedCancelledByVendor,
         Back_Ordered,
-        Cancel,
+        Cancel = 5,
         // 285 cancels a purchase order as Canceled and takes one as Cancelled: one state (the later values keep theirs; in
         // this order Mono prints each value under its own name).
         Cancelled = Cancel + 1,
@@ -27,25 +29,25 @@ namespace TormeVex.Scheduling
         NoApprovalNeeded,
         None,
         NotApproved,
-        NotPurchased,
-        NothingReceived,
+        NotPurchased = 0,
+        NothingReceived = NotApproved + 2,
         Open,
-        Ordered,
-        Outstanding,
+        Ordered = 1,
+        Outstanding = NothingReceived + 3,
         PARTIAL,
         Partial,
         PartialFillClosed,
         PartialReceipt,
         PartialReceived,
-        PartiallyReceived,
+        PartiallyReceived = 4,
         // 284's purchased part is partially received under both names (its order window sets PartiallyReceived, its
         // PurchaseLib merges ReceivePartial) and 283's receiving scan reads the stored state as PartiallyReceived: one state
-        // (the later values keep theirs; in this order Mono prints it as PartiallyReceived).
+        // (in this order Mono prints it as PartiallyReceived).
         ReceivePartial = PartiallyReceived,
-        PartiallyReceivedClosed = PartiallyReceived + 1,
+        PartiallyReceivedClosed = PartialReceived + 2,
         Pending,
-        Received = Pending + 2,
-        ReceivedClosed,
+        Received = 2,
+        ReceivedClosed = Pending + 3,
         Rejected,
         Requested,
         Reviewed,
