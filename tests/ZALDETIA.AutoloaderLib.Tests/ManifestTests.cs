@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.IO;
+using System.Linq;
 using System.Xml;
 using Xunit;
 using ZALDETIA.AutoloaderLib;
@@ -131,6 +132,32 @@ namespace ZALDETIA.AutoloaderLib.Tests
             ArrayList changes = lib.CompareIndividualManifest(local, remote, m_sRoot);
 
             Assert.Equal(sep + "bin" + sep + "b.dll", ((FileStruct)Assert.Single(changes)).FileName);
+        }
+
+        [Fact]
+        public void GetCacheLock_ReadsAFolderHoldingTheVersion_FillsOneThatDoesNot_AndRefusesASecondWriter()
+        {
+            string folder = Path.Combine(m_sRoot, "cache", "pk7");
+            Directory.CreateDirectory(folder);
+            File.WriteAllText(Path.Combine(folder, "File.ver"), "v2:7");
+            for (int i = 1; i <= 2; i++)
+                File.WriteAllText(Path.Combine(folder, "pk7.zip." + i), "chunk");
+            AutoloaderLib lib = new AutoloaderLib(m_sRoot);
+            lib.DataCacheDirectory = Path.Combine(m_sRoot, "cache");
+            lib.ParseConfigFile(m_sRoot);
+            var errors = new System.Collections.Generic.List<string>();
+            string read = string.Empty, write = string.Empty;
+
+            Assert.True(lib.GetCacheLock(null, ref read, ref write, "\\pk7", "pk7.zip.", 2, "7", 10, ref errors));
+            Assert.Equal(string.Empty, write);
+            Assert.True(lib.RemoveLock(read));
+            read = string.Empty;
+            Assert.True(lib.GetCacheLock(null, ref read, ref write, "\\pk7", "pk7.zip.", 2, "8", null, ref errors));
+            Assert.Equal(string.Empty, read);
+            Assert.Equal(new[] { Path.GetFileName(write) }, Directory.GetFiles(folder).Select(Path.GetFileName));
+            string second = string.Empty;
+            Assert.False(lib.GetCacheLock(null, ref read, ref second, "\\pk7", "pk7.zip.", 2, "8", null, ref errors));
+            Assert.Equal(string.Empty, second);
         }
     }
 }
