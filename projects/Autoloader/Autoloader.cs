@@ -356,6 +356,9 @@ namespace ZALDETIA.Autoloader
                     oAutoloaderLib.PostMessageToLogFile("Unable to retrieve PK information from the server for PK version " + PKVersion, "Autoloader.GetPKData", true);
                     return false;
                 }
+                // The user's brands, which the brand filter reads (a manifest kept from an earlier run did not set them).
+                oAutoloaderLib.UserHasAccessToAllBrands = allBrands;
+                oAutoloaderLib.UserBrands = userBrands;
                 oAutoloaderLib.IsPKExist(ConfiguratorPath, PKVersion, brands, out missingBrands, null);
                 ProcessBrandManifests(ConfiguratorID, ConfiguratorVersion, PKVersion, pkFiles, brands);
                 SaveSecondaryManifest("PKManifest.xml", pkFiles);
@@ -363,6 +366,8 @@ namespace ZALDETIA.Autoloader
                 // just made (its DirectoryInfo keeps the state read before Create): the folders are made first.
                 foreach (FileStruct file in pkFiles)
                     Directory.CreateDirectory(Path.GetDirectoryName(TempDirectory + file.FileName));
+                // The progress counts the PK's files, one step each, as 005's downloads set it up for theirs.
+                InitializeProgressBar(pkFiles.Count, 1, false, threadHelper);
                 if (!GetPKFilesNew(threadHelper, true, pkFiles, brands, missingBrands, null) || !oAutoloaderLib.UpdateLocalBrandVersions(brands)
                     || !oAutoloaderLib.UpdateLocalDatabaseNewPKVersion(versionID, ConfiguratorVersion, clientVersion, PKVersion, manifestVersion, requiresConfigUpdate, percentage, parentLevel, createdDate))
                     return false;

@@ -71,7 +71,7 @@ namespace ZALDETIA.Autoloader.Tests
             Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
             WriteConfig(port, " GlobalCacheLocation=\"" + Path.Combine(m_sRoot, "cache") + "\" WebHostingServer=\"http://127.0.0.1:" + port + "\"");
             foreach (string file in new[] { "BlankBraberen.sdf", "DBSchemaUpdater.xml" })
-                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, file), Path.Combine(m_sRoot, file));
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, file), Path.Combine(m_sRoot, file), true);
             using (HttpListener listener = StartWebServices(port, serverContent, zipped, brands))
             {
                 int[] results = new int[runs];
@@ -207,6 +207,24 @@ namespace ZALDETIA.Autoloader.Tests
             Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred }, Run("secret", "new content", true, 1, new string[0]));
             Assert.Contains("Unable to retrieve PK information from the server for PK version 12", Log());
             Assert.Equal("open", Manifest("ProductKnowledge[@newversion='12']", "status"));
+        }
+
+        [Fact]
+        public void Run_AgainOnTheOpenPKSectionOfItsManifest_GetsTheBrandsOfTheUserAsTheServerGivesThem()
+        {
+            // The first run leaves the PK section open (the server has no files for it yet); the next, within the day,
+            // takes the manifest as it is and gets the PK the server now holds, for the user's brand as the server gives it.
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            ServeConfigurator();
+            File.WriteAllText(Path.Combine(m_sData, "Brands.xml"), "<Brands><Brand ID=\"3\" BackendName=\"Acme\" /><Brand ID=\"4\" BackendName=\"Other\" /></Brands>");
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred }, Run("secret", "new content", true, 1, new string[0], "3"));
+            string pk = Path.Combine(m_sData, "Braberen", "Configurators", "DR", "pk12");
+            WriteZip(Path.Combine(pk, "pk12.zip"), "ParadigmPlus.db3", "main");
+            WriteZip(Path.Combine(pk, "Acme", "Acme12.zip"), "ParadigmPlus.db3", "acme");
+            WriteZip(Path.Combine(pk, "Other", "Other12.zip"), "ParadigmPlus.db3", "other");
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1, new string[0], "3"));
+            Assert.Equal("acme", File.ReadAllText(Path.Combine(m_sRoot, "Configurators", "DR", "pk12", "Acme", "ParadigmPlus.db3")));
+            Assert.False(Directory.Exists(Path.Combine(m_sRoot, "Configurators", "DR", "pk12", "Other")));
         }
 
         private AutoloaderStatus Status()
