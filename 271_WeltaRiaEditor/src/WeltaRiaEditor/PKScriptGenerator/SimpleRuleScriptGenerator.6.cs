@@ -29,9 +29,9 @@ namespace WeltaRiaEditor.PKScriptGenerator
             // already written.
             script.Append(AND_SCRIPT);
 
-            if (simpleRule.ConditionTarget != ConditionTargetType.Single)
+            if (simpleRule.ConditionTarget != ConditionTargetType.Window)
             {
-                // For targets other than Single, the test runs across units inside a generated
+                // For targets other than Window, the test runs across units inside a generated
                 // function, and only a call to that function is written here.
                 MultipleUnitsConditionFunction muf = FindOrCreateMultipleUnitsConditionFunction(variableContainer, simpleRule, oVar, conditionType);
                 script.Append(muf.FullVariableName + "()");
@@ -40,7 +40,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
             {
                 // Marking the variable Used makes its declaration appear in the script header.
                 oVar.Used = true;
-                script.Append(GetLikeNotLikeCondition(conditionType == ConditionTypes.Search, oVar.FullVariableName, simpleRule.RuleConditionSearchString, true));
+                script.Append(GetLikeNotLikeCondition(conditionType == ConditionTypes.Search || conditionType == ConditionTypes.Like, oVar.FullVariableName, simpleRule.RuleConditionSearchString, true));
             }
         }
         protected virtual void GenerateSingleExtraCondition(StringBuilder sb, SimpleRule rule)

@@ -1,0 +1,40 @@
+using System.Reflection;
+using Xunit;
+
+namespace WeltaRiaEditor.PKScriptGenerator.Tests
+{
+    /// <summary>The rule builder's Like and Not Like relations (a series, product type or shape name matched to a pattern) written into the generated window filter.</summary>
+    public class SearchConditionTests
+    {
+        private static T Call<T>(string name, params object[] args)
+        {
+            return (T)typeof(ScriptGeneratorTests).GetMethod(name, BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, args);
+        }
+
+        private static RuleDefinition HideColonialWhereSeries(ConditionTypes relation)
+        {
+            var rule = Call<RuleDefinition>("HideColonialWhereWhite");
+            rule.ConditionInformation.RuleConditionSearchType = RuleConditionSearchType.Series;
+            rule.ConditionInformation.RuleConditionSearchString = "Alpha*";
+            rule.ConditionInformation.ConditionTypes.SeriesCondition = relation;
+            return rule;
+        }
+
+        private static bool ColonialShown(WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering filter, string series)
+        {
+            var unit = Call<WeltaRia.AWindow>("Unit", "White");
+            unit.SeriesName = series;
+            filter.WindowQuestionFiltering(unit);
+            return unit.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible;
+        }
+
+        [Fact]
+        public void ASeriesLikeRuleOnTheWindowHoldsWhereTheSeriesMatchesItsPattern()
+        {
+            var filter = Call<WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering>("CompiledFilter", Call<string>("WindowFilterScript", HideColonialWhereSeries(ConditionTypes.Like)));
+
+            Assert.False(ColonialShown(filter, "Alpha 2"));
+            Assert.True(ColonialShown(filter, "Beta"));
+        }
+    }
+}
