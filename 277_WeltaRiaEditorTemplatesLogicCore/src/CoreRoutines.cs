@@ -2471,18 +2471,23 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                 switch (SourceRule.ConditionTypes.QuoteEffectiveDateCondition)
                 {
                     case ConditionTypes.After:
+                    case ConditionTypes.GreaterThan:
                         retVal += "after ";
                         break;
                     case ConditionTypes.AfterOrOn:
+                    case ConditionTypes.GreaterThanOrEqual:
                         retVal += "on or after ";
                         break;
                     case ConditionTypes.Before:
+                    case ConditionTypes.LessThan:
                         retVal += "before ";
                         break;
                     case ConditionTypes.BeforeOrOn:
+                    case ConditionTypes.LessThanOrEqual:
                         retVal += "before or on ";
                         break;
                     case ConditionTypes.IsNot:
+                    case ConditionTypes.NotEqual:
                         retVal += "not ";
                         break;
                 }

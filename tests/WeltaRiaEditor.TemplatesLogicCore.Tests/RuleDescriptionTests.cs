@@ -20,6 +20,17 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
         }
 
         [Fact]
+        public void AQuoteEffectiveDateConditionIsDescribedWithTheRelationTheRuleBuilderGivesIt()
+        {
+            RuleDefinition rule = RuleDefinition.ReturnNewBlankRule(SimpleRuleTypes.Pricing);
+            rule.ConditionInformation = new SimpleRule { ConditionTarget = ConditionTargetType.Unit, QuoteEffectiveDate = new System.DateTime(2024, 3, 1) };
+            rule.ConditionInformation.ConditionTypes.QuoteEffectiveDateCondition = ConditionTypes.GreaterThanOrEqual;
+            int splitPoint;
+
+            Assert.Contains("the quote's effective date is on or after 2024-03-01", CoreRoutines.GenerateRuleDescription(rule, new GenerateDescriptionsContextInformation(null), out splitPoint));
+        }
+
+        [Fact]
         public void ARuleWithoutAConditionIsNotValid()
         {
             string[] errors;
