@@ -36,5 +36,17 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.False(ColonialShown(filter, "Alpha 2"));
             Assert.True(ColonialShown(filter, "Beta"));
         }
+
+        [Fact]
+        public void ASeriesNotLikeRuleOverAllUnitsTestsEachUnitsSeriesAgainstItsPattern()
+        {
+            var rule = HideColonialWhereSeries(ConditionTypes.NotLike);
+            rule.ConditionInformation.ConditionTarget = ConditionTargetType.AllUnits;
+
+            string script = Call<string>("WindowFilterScript", rule);
+
+            Assert.Contains("For Each oW As AWindow in GetAllUnits()", script);
+            Assert.Contains("Not (Not String.IsNullOrEmpty(oW.SeriesName) AndAlso oW.SeriesName.StartsWith(\"Alpha\"", script);
+        }
     }
 }

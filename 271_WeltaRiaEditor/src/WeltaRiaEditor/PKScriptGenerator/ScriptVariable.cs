@@ -154,12 +154,15 @@ namespace WeltaRiaEditor.PKScriptGenerator
             switch (sourceRule.ConditionTarget)
             {
                 case ConditionTargetType.US:
+                case ConditionTargetType.UnitAndSubunits:
                     sName = "US";
                     break;
                 case ConditionTargetType.AUS:
+                case ConditionTargetType.AllUnitsSubUnits:
                     sName = "AUS";
                     break;
                 case ConditionTargetType.AU:
+                case ConditionTargetType.AllUnits:
                     sName = "AU";
                     break;
                 default:

@@ -540,9 +540,11 @@ namespace WeltaRiaEditor.PKScriptGenerator
             switch (conditionType)
             {
                 case ConditionTypes.Search:
+                case ConditionTypes.Like:
                     sReturnVal = GetLikeNotLikeCondition(true, variablePortion, answerPortion, false);
                     break;
                 case ConditionTypes.DontSearch:
+                case ConditionTypes.NotLike:
                     sReturnVal = GetLikeNotLikeCondition(false, variablePortion, answerPortion, false);
                     break;
                 case ConditionTypes.ExcludeZero:
