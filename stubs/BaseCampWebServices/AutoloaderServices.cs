@@ -105,6 +105,17 @@ namespace BaseCampWebServices
                     Add(oReply, Call.Method + "Result", sPK == null ? "Failed" : "Success");
                     Add(oReply, "serializedBrandVersions", oBrands.OuterXml);
                     return true;
+                case "GetAllRelatedVersions3":
+                    // No PK dependencies are served here: each PK version asked for that the server holds
+                    // is related to itself alone, with no brands of its own (the version IDs are not kept).
+                    bool bRelated = Configurator(Call["configuratorID"]) != null;
+                    XmlDocument oRelated = new XmlDocument();
+                    XmlElement oRelatedList = (XmlElement)oRelated.AppendChild(oRelated.CreateElement("ArrayOfPKBrandDependencies"));
+                    foreach (XmlNode oPKVersion in Call.Parameter("pkVersions").ChildNodes.Cast<XmlNode>().Where(v => bRelated && PKFolder(Call["configuratorID"], v.InnerText) != null))
+                        Add(Add(oRelatedList, "PKBrandDependencies", null), "PKVersion", oPKVersion.InnerText);
+                    Add(oReply, Call.Method + "Result", bRelated ? "Success" : "Failed");
+                    Add(oReply, "serializedVersionIDList", oRelated.OuterXml);
+                    return true;
                 case "GetServerZippedPKManifest":
                 case "GetServerZippedBrandPKManifest":
                     // The files of the main PK (the PK version's folder) or of a brand's folder in it.

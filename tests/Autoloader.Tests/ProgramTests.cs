@@ -200,6 +200,19 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         [Fact]
+        public void Run_WithItsFilesCurrent_ChecksTheCacheForTheNewPK_AndDownloadsIt()
+        {
+            // No file to download: the PK alone is new, so the run asks the server for the PK's related
+            // versions and looks for them in its cache (which has none) before it fetches the PK.
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "same");
+            ServeConfigurator();
+            WriteZip(Path.Combine(m_sData, "Braberen", "Configurators", "DR", "pk12", "pk12.zip"), "ParadigmPlus.db3", "main");
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "same", false, 1, new string[0]));
+            Assert.Equal("main", File.ReadAllText(Path.Combine(m_sRoot, "Configurators", "DR", "pk12", "ParadigmPlus.db3")));
+            Assert.Equal("closed", Manifest("ProductKnowledge[@newversion='12']", "status"));
+        }
+
+        [Fact]
         public void Run_WithAPKVersionTheServerHasNoFilesFor_EndsInError_AndLeavesThePKSectionOpen()
         {
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
