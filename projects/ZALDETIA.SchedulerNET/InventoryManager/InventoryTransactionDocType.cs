@@ -2,6 +2,7 @@ namespace ZALDETIA.InventoryManager
 {
     public enum InventoryTransactionDocType
     {
+        Unknown = -1,
         ADJWOQTY,
         Adjustment,
         Assembly,
@@ -30,7 +31,6 @@ namespace ZALDETIA.InventoryManager
         Sales,
         TransferIn,
         TransferOut,
-        Unknown,
         WO,
         WorkOrder
     }
