@@ -523,17 +523,17 @@ namespace ZALDETIA.SchedulerNET
 			{
 				if (chkOptional.Checked)
 				{
-					return ZALDETIA.View.FilterOperands.Optional;
+					return ZALDETIA.View.FilterOperands.Or;
 				}
 				else
 				{
-					return ZALDETIA.View.FilterOperands.Mandatory;
+					return ZALDETIA.View.FilterOperands.And;
 				}
 			}
 			set
 			{
 				// Only Optional changes the checkbox. Assigning Mandatory leaves it as it is.
-				if (value == ZALDETIA.View.FilterOperands.Optional)
+				if (value == ZALDETIA.View.FilterOperands.Or)
 				{
 					chkOptional.Checked = true;
 				}

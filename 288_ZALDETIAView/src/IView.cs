@@ -50,9 +50,7 @@ namespace ZALDETIA.View
     /// And is 0 and is therefore the default value.
     /// </summary>
     And,
-    Or,
-    Mandatory = And,
-    Optional = Or
+    Or
   }
 
   #endregion //End Delegates and Enumerations
