@@ -9,8 +9,6 @@ namespace ZALDETIA.InventoryManager
         WorkOrder,  //1
         Assembly,  //2
         Container,  //3
-        Workorder = WorkOrder,
-        ctCONTAINER = Container,
-        TransferContainer = Container
+        Workorder = WorkOrder
     }
 }

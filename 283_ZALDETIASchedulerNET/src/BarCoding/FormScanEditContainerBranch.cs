@@ -508,7 +508,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
             for (int iCtr = 0; iCtr < ItemContainers.Count; iCtr++)
             {
                 ItemContainer oItemContainer = ItemContainers[iCtr];
-                if (oItemContainer.ItemType == ItemTypeInventoryTransfer.TransferContainer)
+                if (oItemContainer.ItemType == ItemTypeInventoryTransfer.Container)
                 {//item is container
                     Quantity += m_oDataAccess.GetTotalQuantityOnHandOfContainer(oItemContainer.ItemID);
                 }

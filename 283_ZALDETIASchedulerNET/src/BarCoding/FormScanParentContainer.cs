@@ -653,7 +653,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 			for (int i = 0; i < ItemContainers.Count; i++)
 			{	
 				ItemContainer itemCont = ItemContainers[i];
-				if (itemCont.ItemType == ItemTypeInventoryTransfer.ctCONTAINER)
+				if (itemCont.ItemType == ItemTypeInventoryTransfer.Container)
 				{
 					qty += m_oDataAccess.GetTotalQuantityOnHandOfContainer(itemCont.ItemID);
 				}
