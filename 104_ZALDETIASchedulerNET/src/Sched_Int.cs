@@ -316,8 +316,6 @@ namespace ZALDETIA.SchedulerNET
         NotPrinted = 2,
         PrintedCreditInvoice = 3,
         NotPrintedCreditInvoice = 4,
-        ToBePrinted = NotPrinted,
-        CreditMemo = NotPrintedCreditInvoice,
     }
 
     public enum ProductionRunStatus
@@ -545,8 +543,6 @@ namespace ZALDETIA.SchedulerNET
         NotSent = 2,
         SentCreditInvoice = 3,
         NotSentCreditInvoice = 4,
-        ToBeSent = NotSent,
-        CreditMemo = NotSentCreditInvoice,
     }
 
     public enum ScheduleViews

@@ -1048,7 +1048,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing{
 		{
 			// Use formPrintInvoices to print all "credit" invoices
 			formPrintInvoices prtInvoices = new formPrintInvoices(m_oIcon, m_clsAppObject, m_oCurrentInvoice, false); 
-			prtInvoices.Initialize(m_oDataAccess, PrintInfoStatus.CreditMemo);
+			prtInvoices.Initialize(m_oDataAccess, PrintInfoStatus.NotPrintedCreditInvoice);
 			prtInvoices.ShowDialog((IWin32Window)this);
 		}
 
@@ -1056,7 +1056,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing{
 		{
 			// send all "credit" invoices
 			formPrintInvoices prtInvoices = new formPrintInvoices(m_oIcon, m_clsAppObject, m_oCurrentInvoice, true); 
-			prtInvoices.Initialize(m_oDataAccess, SentInfoStatus.CreditMemo);
+			prtInvoices.Initialize(m_oDataAccess, SentInfoStatus.NotSentCreditInvoice);
 			prtInvoices.ShowDialog((IWin32Window)this);
 		}
 		#endregion

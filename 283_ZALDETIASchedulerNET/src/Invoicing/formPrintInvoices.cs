@@ -767,8 +767,8 @@ namespace ZALDETIA.SchedulerNET.Invoicing
         /// </summary>
         public void Initialize(BaseDataAccess da)
         {
-            if (!m_isFax) Initialize(da, PrintInfoStatus.ToBePrinted);
-            else Initialize(da, SentInfoStatus.ToBeSent);
+            if (!m_isFax) Initialize(da, PrintInfoStatus.NotPrinted);
+            else Initialize(da, SentInfoStatus.NotSent);
         }
 
         #region Private Methods
@@ -853,7 +853,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             {
                 cboInvoiceType.Items.Add(infoStatus);
             }
-            this.cboInvoiceType.SelectedItem = PrintInfoStatus.ToBePrinted;
+            this.cboInvoiceType.SelectedItem = PrintInfoStatus.NotPrinted;
         }
 
         private void InitializeComboFaxBox()
@@ -862,7 +862,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             {
                 cboInvoiceType.Items.Add(infoStatus);
             }
-            this.cboInvoiceType.SelectedItem = SentInfoStatus.ToBeSent;
+            this.cboInvoiceType.SelectedItem = SentInfoStatus.NotSent;
         }
 
         private void InitializeListView()
