@@ -8,7 +8,6 @@ namespace ZALDETIA.InventoryManager
         Part,  //0
         WorkOrder,  //1
         Assembly,  //2
-        Container,  //3
-        Workorder = WorkOrder
+        Container  //3
     }
 }

@@ -494,7 +494,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                     for (int i = 0; i < lItemCon.Count; i++)
                     {
                         if (lItemCon[i].ItemType == ItemTypeInventoryTransfer.Assembly ||
-                            lItemCon[i].ItemType == ItemTypeInventoryTransfer.Workorder)
+                            lItemCon[i].ItemType == ItemTypeInventoryTransfer.WorkOrder)
                         {
                             lItemConUnload.Add(lItemCon[i]);
                         }
@@ -575,7 +575,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
             {
                 trans = "Unload Sequence #" + oItemCon.Code;
             }
-            else if (oItemCon.ItemType == ItemTypeInventoryTransfer.Workorder)
+            else if (oItemCon.ItemType == ItemTypeInventoryTransfer.WorkOrder)
             {
                 trans = "Unload Workorder #" + oItemCon.Code;
             }

@@ -109,7 +109,7 @@ namespace ZALDETIA.ItemMasterControl
             this.lblSeqWO.Text = "Workorder #";
             this.columnHeader1.Text = "Workorder #";
             this.columnHeader2.Text = "Description";
-            myStatus = ItemTypeInventoryTransfer.Workorder;
+            myStatus = ItemTypeInventoryTransfer.WorkOrder;
             flagContainer = pflagContainer;
         }
 
@@ -123,7 +123,7 @@ namespace ZALDETIA.ItemMasterControl
             }
             else
             {
-                myAssmWO = m_oDataAccess.SearchAssemblyWO(this.txtSearch.Text.Trim(), flagContainer ? ContainerID :0, ItemTypeInventoryTransfer.Workorder,flagFromContainer);
+                myAssmWO = m_oDataAccess.SearchAssemblyWO(this.txtSearch.Text.Trim(), flagContainer ? ContainerID :0, ItemTypeInventoryTransfer.WorkOrder,flagFromContainer);
             }
             // Orders work orders numerically. The text before the first space must parse as an
             // integer, and so must the text between that space and "of". For example, "12 3of5"
@@ -387,7 +387,7 @@ namespace ZALDETIA.ItemMasterControl
                         WorkOrder tmpAssmWO = (WorkOrder)myAssmWO[sdex[i]];
                         item.ItemID = Convert.ToInt32(tmpAssmWO.WorkOrderID);
                         item.Code = tmpAssmWO.WorkOrderNumber;
-                        item.ItemType = ItemTypeInventoryTransfer.Workorder;
+                        item.ItemType = ItemTypeInventoryTransfer.WorkOrder;
                         item.Description = tmpAssmWO.Description;
 
                     }
@@ -421,7 +421,7 @@ namespace ZALDETIA.ItemMasterControl
             if (myStatus == ItemTypeInventoryTransfer.Assembly)
                 PopulateAssembly();
 
-            if (myStatus == ItemTypeInventoryTransfer.Workorder)
+            if (myStatus == ItemTypeInventoryTransfer.WorkOrder)
                 PopulateWorkorder();
 
             this.Cursor = System.Windows.Forms.Cursors.Arrow;
