@@ -70,4 +70,51 @@ Public Class BillOfMaterialsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ASilverOnCloudSlidingDoorsFixingBlockTakesTheSilverScrewColor()
+        Using database As New LocalDatabase()
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            asUnit.DataAccess = database.Open()
+            ' The cached lookups: the product tree, and no item master row for the plug and weep cover.
+            Dim tree As New DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Sliding Patio Door", 0)
+            Dim cache As New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}
+            Dim noItem As New DataTable
+            noItem.Columns.Add("Name")
+            noItem.Columns.Add("UOM")
+            For Each code In {"500073", "6194953"}
+                cache(" SELECT IG.Name FROM Milenix_ItemMasters IM JOIN Milenix_ItemGroups IG ON IM.GroupID = IG.GroupID WHERE Code = '" & code & "'") = noItem
+                cache(" SELECT * FROM Milenix_ItemMasters WHERE Code = '" & code & "'") = noItem
+            Next
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = cache}
+            asUnit.PropertyBag = New Hashtable
+            asUnit.SeriesName = "Teutonic Series"
+            Dim windowset As New Windowset With {.Name = "Sliding Patio Door", .DisplayName = "Sliding Patio Door"}
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            asUnit.glass.Add(New Glass)
+            asUnit.glass.Add(New Glass)
+            asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit"})
+            asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Species-Finish-Color"})
+            For Each answer In {"Unit|Unit Type|Complete Unit", "Species-Finish-Color|Base Color|Cloud", "Species-Finish-Color|Exterior Coating|Yes", "Species-Finish-Color|Exterior Coating Color|Silver"}
+                Dim parts = answer.Split("|"c)
+                asUnit.QuestionGroups(parts(0)).Questions.Add(New Question With {.BackendName = parts(1), .Visible = True, .CurrentAnswer = New Answer With {.BackendName = parts(2)}})
+            Next
+            Dim bom As New MultilevelBom("Unit", 1)
+            Dim frame As New MultilevelBom("Frame", 1)
+            bom.Add(frame)
+
+            ' As the bills of materials run it for a Teutonic sliding patio door (PK 1025).
+            Dim hardware As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1025", "BillOfMaterials_Hardware_Misc", 0)
+            DirectCast(hardware, AVSAObject).LibraryObject = asUnit.LibraryObject
+            hardware.GetType().GetMethod("Hardware_TeutonicForgent_SlidingPatioDoor", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(hardware, New Object() {unit, bom})
+
+            ' Silver on Cloud is "3S0", as the frame and glazing parts' colour suffixes give it (256).
+            Assert.Equal("6198253S0", frame.Parts(0).ID)
+        End Using
+    End Sub
+
 End Class
