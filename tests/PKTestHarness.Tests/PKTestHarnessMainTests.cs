@@ -113,6 +113,64 @@ namespace PKTestHarness.Tests
             Assert.Throws<System.Data.SqlClient.SqlException>(() => new FormUnitTestTemplates(appObject, true, null, config));
         }
 
+        private static IEnumerable<Control> AllControls(Control parent)
+        {
+            return parent.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(AllControls(c)));
+        }
+
+        /// <summary>Chooses the file in an open dialog: its file name box, then Open.</summary>
+        private static void ChooseFile(Form dialog, string file)
+        {
+            AllControls(dialog).OfType<ComboBox>().First(c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = file;
+            ((Button)dialog.AcceptButton).PerformClick();
+        }
+
+        [Fact]
+        public void CompareUnitTestMarksTheLinesOfTwoSavedResultsThatDiffer()
+        {
+            MakeClientFolder();
+            string first = Path.Combine(m_sApp, "resultA.xml"), second = Path.Combine(m_sApp, "resultB.xml");
+            File.WriteAllLines(first, new[] { "<Test>", "<Price>10</Price>" });
+            File.WriteAllLines(second, new[] { "<Test>", "<Price>12</Price>", "</Test>" });
+            PKToolsConfig config;
+            clsApplicationObject appObject;
+            Assert.True(PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKTestHarness, null, "", "", "", "", "", out config, out appObject));
+            var marked = new List<string>();
+            using (FormNewTestHarness form = new FormNewTestHarness(config, appObject, null, default(ZALDETIA.PKTesting.TestHarnessExecutionMode), null))
+            using (Timer secondFile = new Timer { Interval = 20 })
+            {
+                form.Show();
+                // The harness asks again in the same open dialog, for the second file.
+                secondFile.Tick += (s, e) =>
+                {
+                    Form dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.Text == "Select the second file to compare");
+                    if (dialog != null)
+                    {
+                        secondFile.Stop();
+                        ChooseFile(dialog, second);
+                    }
+                };
+                secondFile.Start();
+                Click(form, "menuItemCompareUnitTest", f =>
+                {
+                    if (f is FormCompareTestResults)
+                    {
+                        ListView rows = f.Controls.OfType<ListView>().Single();
+                        marked.AddRange(rows.Items.Cast<ListViewItem>().Where(i => i.BackColor != rows.BackColor).Select(i => i.Text));
+                    }
+                    else
+                    {
+                        ChooseFile(f, first);
+                    }
+                    return DialogResult.OK;
+                });
+            }
+            File.Delete(first);
+            File.Delete(second);
+            // The second line differs and the third stands in one file only.
+            Assert.Equal(new[] { "2", "3" }, marked);
+        }
+
         [Fact]
         public void ALineLoadedFromTheClipboardShowsItsUnitXml()
         {
