@@ -172,6 +172,25 @@ namespace PKTestHarness.Tests
         }
 
         [Fact]
+        public void ALineFromATestCaseIsRefusedOverTheLocalDatabase()
+        {
+            MakeClientFolder();
+            PKToolsConfig config;
+            clsApplicationObject appObject;
+            Assert.True(PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKTestHarness, null, "", "", "", "", "", out config, out appObject));
+            using (FormNewTestHarness form = new FormNewTestHarness(config, appObject, null, default(ZALDETIA.PKTesting.TestHarnessExecutionMode), null))
+            {
+                form.Show();
+                // The test cases are the server's: a local user's number is asked for, then refused.
+                Assert.Equal(new[] { "Load Test Case", "Test case 42 could not be loaded." }, Click(form, "mnuLoadLineFromTestCase", f =>
+                {
+                    foreach (TextBox box in AllControls(f).OfType<TextBox>()) box.Text = " 42 ";
+                    return DialogResult.OK;
+                }));
+            }
+        }
+
+        [Fact]
         public void ALineLoadedFromTheClipboardShowsItsUnitXml()
         {
             MakeClientFolder();
