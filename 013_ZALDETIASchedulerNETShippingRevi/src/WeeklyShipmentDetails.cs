@@ -391,11 +391,11 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         // Only an internal shipment writes the receiving branch; unchecking keeps
                         // the earlier ID on the record.
                         m_oWeeklyShipment.ReceivingBranchID = nReceivingBranchID;
-                        m_oWeeklyShipment.InternalShipmentStatus = InternalShipmentStatus.Incomplete;
+                        m_oWeeklyShipment.InternalShipmentStatus = InternalShipmentStatus.Open;
                     }
                     else // external/staged shipment
                     {
-                        m_oWeeklyShipment.InternalShipmentStatus = InternalShipmentStatus.NotStaged;
+                        m_oWeeklyShipment.InternalShipmentStatus = InternalShipmentStatus.NotInternal;
                     }
                 }
 

@@ -233,9 +233,6 @@ namespace ZALDETIA.SchedulerNET
         Arrived = 2,
         // 013's shipment editor: an internal shipment that has shipped.
         Shipped = 3,
-        // 013's weekly shipment editor names the two states a new shipment starts in.
-        NotStaged = NotInternal,
-        Incomplete = Open,
     }
 
     /// <summary>

@@ -22,7 +22,7 @@ namespace ZALDETIA.SchedulerNET
         public virtual void ReceivePurchasedPartGroup(int PurchasedPartsGroupsID, double ReceivingQuantity, PurchasedPartStatusEnum Status, string PurchaseOrderID, int BranchID, int? SubLocationID)
         {
             Execute("ReceivePurchasedPartGroup", "@PurchasedPartsGroupsID", PurchasedPartsGroupsID, "@ReceivingQuantity", ReceivingQuantity,
-                "@Status", Status.ToString(), "@PurchaseOrderID", PurchaseOrderID, "@BranchID", BranchID, "@SubLocationID", SubLocationID);
+                "@Status", (int)Status, "@PurchaseOrderID", PurchaseOrderID, "@BranchID", BranchID, "@SubLocationID", SubLocationID);
         }
     }
 }
