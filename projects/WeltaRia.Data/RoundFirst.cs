@@ -59,6 +59,10 @@ namespace WeltaRia.Data
         W,
         Width_Wins,
         Yes,
+        // The orders the editor's pricing script generator writes (271's GetRoundFirstParams).
+        WidthRoundAll,
+        HeightRoundAll,
+        InterpolateAll,
         /// <summary>The default of the local float lookups: width first, as the string and server lookups' default.</summary>
         FIT = Width
     }
