@@ -171,8 +171,8 @@ namespace TormeVex.Quotation
             element.SetAttribute("SpecialOrderUnit", XmlConvert.ToString(item.SpecialOrderUnit));
             element.SetAttribute("ProductCode", item.ProductCode ?? string.Empty);
             element.SetAttribute("CategoryCode", item.CategoryCode ?? string.Empty);
-            element.SetAttribute("Field1", item.ExtraFields[0] ?? string.Empty);
-            element.SetAttribute("Field2", item.ExtraFields[1] ?? string.Empty);
+            for (int i = 0; i < item.ExtraFields.Length; i++)
+                element.SetAttribute("Field" + (i + 1), item.ExtraFields[i] ?? string.Empty);
             foreach (string name in LineItemPrices)
             {
                 object value = typeof(clsLineItem).GetProperty(name).GetValue(item);
@@ -298,8 +298,8 @@ namespace TormeVex.Quotation
                 item.ProductCode = element.GetAttribute("ProductCode");
                 item.CategoryCode = element.GetAttribute("CategoryCode");
             }
-            item.ExtraFields[0] = element.GetAttribute("Field1");
-            item.ExtraFields[1] = element.GetAttribute("Field2");
+            for (int i = 0; i < item.ExtraFields.Length; i++)
+                item.ExtraFields[i] = element.GetAttribute("Field" + (i + 1));
             foreach (string name in LineItemPrices)
             {
                 PropertyInfo price = typeof(clsLineItem).GetProperty(name);

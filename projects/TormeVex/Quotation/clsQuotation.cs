@@ -118,7 +118,7 @@ namespace TormeVex.Quotation
             return LineItemMasters.GetEnumerator();
         }
 
-        /// <summary>&lt;Quotation ...&gt; with the quote's own values and its user as attributes, its header, its contact and project owner, a &lt;LineItemMaster&gt; per line and an &lt;Attachment&gt; per attachment.</summary>
+        /// <summary>&lt;Quotation ...&gt; with the quote's own values, its user and its extra fields (Field1..Field10) as attributes, its header, its contact and project owner, a &lt;LineItemMaster&gt; per line and an &lt;Attachment&gt; per attachment.</summary>
         public string GetSerialization()
         {
             XmlDocument doc = new XmlDocument();
@@ -137,6 +137,9 @@ namespace TormeVex.Quotation
             }
             quote.SetAttribute("UserID", PIT.gUserID.ToString());
             quote.SetAttribute("MachineID", PIT.gMachineID.ToString());
+            for (int i = 0; i < ExtraFields.Length; i++)
+                if (ExtraFields[i] != null)
+                    quote.SetAttribute("Field" + (i + 1), ExtraFields[i]);
             if (QuoteHeader?.QuoteHeaderXML != null)
                 quote.AppendChild(doc.CreateElement("QuoteHeader")).InnerText = QuoteHeader.QuoteHeaderXML;
             if (clientinfo != null)
@@ -188,6 +191,9 @@ namespace TormeVex.Quotation
                 }
             if (quote.HasAttribute("UserID"))
                 PIT = new PersonalInfoTag { gUserID = new Guid(quote.GetAttribute("UserID")), gMachineID = new Guid(quote.GetAttribute("MachineID")) };
+            for (int i = 0; i < ExtraFields.Length; i++)
+                if (quote.HasAttribute("Field" + (i + 1)))
+                    ExtraFields[i] = quote.GetAttribute("Field" + (i + 1));
             LineItemMasters.Clear();
             QuoteAttachments.Clear();
             foreach (XmlElement child in quote.ChildNodes)

@@ -1,0 +1,29 @@
+using TormeVex.Quotation;
+using Xunit;
+
+namespace TormeVex.Tests
+{
+    public class QuoteSerializationRoundTripTests
+    {
+        [Fact]
+        public void AQuoteBackFromTheServerKeepsItsExtraFieldsAndItsLinesExtraFields()
+        {
+            // The upload sends the quote's serialization, the download (DaltaRix's DownloadQuote) loads it again and
+            // saves it locally: 057 reads the original submission time from the quote's field 10, 166 and 044 the
+            // delayed release flags from its field 6 and the deferred screen marker from a line item's field 11.
+            clsQuotation quote = new clsQuotation { QuotationID = System.Guid.NewGuid() };
+            quote.ExtraFields[(int)clsQuotation.QuoteExtraFieldsIndexes.QuoteExcludesDelayedScreenLineItems] = "4";
+            quote.ExtraFields[9] = "12/16/2026 10:30:00";
+            clsLineItemMaster line = new clsLineItemMaster();
+            line.AddLineItem(new clsLineItem());
+            line.LineItems[0].ExtraFields[(int)clsLineItem.LineExtraFieldsIndexes.LineItemIsDeferred] = "DS";
+            quote.AddLineItemMaster(line);
+
+            clsQuotation back = new clsQuotation();
+            back.LoadSerialization(quote.GetSerialization());
+
+            Assert.Equal(("4", "12/16/2026 10:30:00"), (back.ExtraFields[5], back.ExtraFields[9]));
+            Assert.Equal("DS", back.LineItemMasters[0].LineItems[0].ExtraFields[10]);
+        }
+    }
+}
