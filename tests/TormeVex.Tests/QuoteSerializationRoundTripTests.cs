@@ -25,5 +25,20 @@ namespace TormeVex.Tests
             Assert.Equal(("4", "12/16/2026 10:30:00"), (back.ExtraFields[5], back.ExtraFields[9]));
             Assert.Equal("DS", back.LineItemMasters[0].LineItems[0].ExtraFields[10]);
         }
+
+        [Fact]
+        public void AServiceOrderReopenedKeepsItsSpecialHeaderData()
+        {
+            // 166 dates a service order by its special header data "EffectiveDate" and saves it (the local store and
+            // the order send its serialization); 016 configures its lines at that date when it is opened again.
+            clsQuotation serviceOrder = new clsQuotation { QuotationID = System.Guid.NewGuid() };
+            serviceOrder.SetSpecialHeaderDataDate("EffectiveDate", new System.DateTime(2026, 3, 2));
+            serviceOrder.SetSpecialHeaderData("Delay", "Screen only");
+
+            clsQuotation reopened = new clsQuotation();
+            reopened.LoadSerialization(serviceOrder.GetSerialization());
+
+            Assert.Equal((new System.DateTime(2026, 3, 2), "Screen only"), (reopened.GetSpecialHeaderDataDate("EffectiveDate"), reopened.GetSpecialHeaderData("Delay")));
+        }
     }
 }

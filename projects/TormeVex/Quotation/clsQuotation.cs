@@ -118,7 +118,7 @@ namespace TormeVex.Quotation
             return LineItemMasters.GetEnumerator();
         }
 
-        /// <summary>&lt;Quotation ...&gt; with the quote's own values, its user and its extra fields (Field1..Field10) as attributes, its header, its contact and project owner, a &lt;LineItemMaster&gt; per line and an &lt;Attachment&gt; per attachment.</summary>
+        /// <summary>&lt;Quotation ...&gt; with the quote's own values, its user and its extra fields (Field1..Field10) as attributes, its header and special header data (a &lt;SpecialHeaderData Name Value&gt; each), its contact and project owner, a &lt;LineItemMaster&gt; per line and an &lt;Attachment&gt; per attachment.</summary>
         public string GetSerialization()
         {
             XmlDocument doc = new XmlDocument();
@@ -142,6 +142,12 @@ namespace TormeVex.Quotation
                     quote.SetAttribute("Field" + (i + 1), ExtraFields[i]);
             if (QuoteHeader?.QuoteHeaderXML != null)
                 quote.AppendChild(doc.CreateElement("QuoteHeader")).InnerText = QuoteHeader.QuoteHeaderXML;
+            foreach (KeyValuePair<string, string> data in specialHeaderData)
+            {
+                XmlElement element = (XmlElement)quote.AppendChild(doc.CreateElement("SpecialHeaderData"));
+                element.SetAttribute("Name", data.Key);
+                element.SetAttribute("Value", data.Value);
+            }
             if (clientinfo != null)
                 quote.AppendChild(doc.CreateElement("ClientInfo")).InnerText = clientinfo.GetSerialization();
             if (ProjectOwner != null)
@@ -196,6 +202,7 @@ namespace TormeVex.Quotation
                     ExtraFields[i] = quote.GetAttribute("Field" + (i + 1));
             LineItemMasters.Clear();
             QuoteAttachments.Clear();
+            specialHeaderData.Clear();
             foreach (XmlElement child in quote.ChildNodes)
             {
                 if (child.Name == "LineItemMaster")
@@ -216,6 +223,10 @@ namespace TormeVex.Quotation
                         clientinfo = contact;
                     else
                         ProjectOwner = contact;
+                }
+                else if (child.Name == "SpecialHeaderData")
+                {
+                    SetSpecialHeaderData(child.GetAttribute("Name"), child.GetAttribute("Value"));
                 }
                 else if (child.Name == "Attachment")
                 {
