@@ -40,5 +40,21 @@ namespace TormeVex.Tests
 
             Assert.Equal((new System.DateTime(2026, 3, 2), "Screen only"), (reopened.GetSpecialHeaderDataDate("EffectiveDate"), reopened.GetSpecialHeaderData("Delay")));
         }
+
+        [Fact]
+        public void ALineInsertedAtALockedNumberKeepsItWhenTheReopenedQuoteIsRenumbered()
+        {
+            // 293's incremental insert locks the number it gives a line (6 after 3); the quote is saved, opened again
+            // and renumbered at the next edit, which keeps a locked number.
+            clsQuotation quote = new clsQuotation { QuotationID = System.Guid.NewGuid() };
+            foreach (int number in new[] { 1, 2, 3, 6 })
+                quote.AddLineItemMaster(new clsLineItemMaster(number) { NumberLocked = number == 6 });
+
+            clsQuotation reopened = new clsQuotation();
+            reopened.LoadSerialization(quote.GetSerialization());
+            reopened.ResetLineItemMasterNumber();
+
+            Assert.Equal(6, reopened.LineItemMasters[3].Number);
+        }
     }
 }

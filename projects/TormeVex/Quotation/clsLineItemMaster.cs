@@ -105,7 +105,7 @@ namespace TormeVex.Quotation
         }
 
         /// <summary>
-        /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields as attributes (its drawing's primes in base64), a
+        /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields and its number lock as attributes (its drawing's primes in base64), a
         /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its quantity, cancel state, configurator type and ID, special order flag, product and category codes, prices, modifiers, discounts, drawing and BOM
         /// too, its sub-lines nested) and nested sub-lines.
         /// </summary>
@@ -137,6 +137,7 @@ namespace TormeVex.Quotation
             master.SetAttribute("PKVersionNumber", XmlConvert.ToString(PKVersionNumber));
             master.SetAttribute("ProductKnowledgeVer", XmlConvert.ToString(ProductKnowledgeVer));
             master.SetAttribute("BrandID", XmlConvert.ToString(BrandID));
+            master.SetAttribute("NumberLocked", XmlConvert.ToString(NumberLocked));
             WriteDrawing(master, SerializedDrawingPrimes);
             foreach (string drawing in DrawingFileNames)
             {
@@ -252,6 +253,8 @@ namespace TormeVex.Quotation
                 ProductKnowledgeVer = XmlConvert.ToInt32(master.GetAttribute("ProductKnowledgeVer"));
             if (master.HasAttribute("BrandID"))
                 BrandID = XmlConvert.ToInt32(master.GetAttribute("BrandID"));
+            if (master.HasAttribute("NumberLocked"))
+                NumberLocked = XmlConvert.ToBoolean(master.GetAttribute("NumberLocked"));
             SerializedDrawingPrimes = ReadDrawing(master);
             LineItems.Clear();
             DrawingFileNames.Clear();
