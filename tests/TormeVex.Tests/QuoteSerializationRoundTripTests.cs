@@ -56,5 +56,22 @@ namespace TormeVex.Tests
 
             Assert.Equal(6, reopened.LineItemMasters[3].Number);
         }
+
+        [Fact]
+        public void ALineItemKeepsItsPlaceInItsUnitGroupThroughTheLocalStore()
+        {
+            // The configurator numbers each line item by its unit's place in the group (LineItemOrder); 166 makes a
+            // deferred screen service order line only from the item at place 1 of a quote loaded from the local store.
+            clsQuotation quote = new clsQuotation { QuotationID = System.Guid.NewGuid() };
+            clsLineItemMaster line = new clsLineItemMaster();
+            line.AddLineItem(new clsLineItem { LineItemOrder = 1 });
+            line.AddLineItem(new clsLineItem { LineItemOrder = 2 });
+            quote.AddLineItemMaster(line);
+
+            clsQuotation loaded = new clsQuotation();
+            loaded.LoadSerialization(quote.GetSerialization());
+
+            Assert.Equal(new[] { 1, 2 }, loaded.LineItemMasters[0].LineItems.ConvertAll(item => item.LineItemOrder));
+        }
     }
 }

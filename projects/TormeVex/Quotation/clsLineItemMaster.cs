@@ -106,7 +106,7 @@ namespace TormeVex.Quotation
 
         /// <summary>
         /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields and its number lock as attributes (its drawing's primes in base64), a
-        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its quantity, cancel state, configurator type and ID, special order flag, product and category codes, prices, modifiers, discounts, drawing and BOM
+        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its place in its unit group, quantity, cancel state, configurator type and ID, special order flag, product and category codes, prices, modifiers, discounts, drawing and BOM
         /// too, its sub-lines nested) and nested sub-lines.
         /// </summary>
         public string GetSerialization()
@@ -161,6 +161,7 @@ namespace TormeVex.Quotation
             XmlElement element = doc.CreateElement("LineItem");
             element.SetAttribute("ID", item.LineItemID.ToString());
             element.SetAttribute("Number", XmlConvert.ToString(item.Number));
+            element.SetAttribute("LineItemOrder", XmlConvert.ToString(item.LineItemOrder));
             element.SetAttribute("Description", item.Description ?? string.Empty);
             element.SetAttribute("ProductionStatus", XmlConvert.ToString((int)item.productionStatus));
             element.SetAttribute("LeadTime", XmlConvert.ToString(item.LeadTime));
@@ -283,6 +284,8 @@ namespace TormeVex.Quotation
         {
             item.LineItemID = new Guid(element.GetAttribute("ID"));
             item.Number = XmlConvert.ToInt32(element.GetAttribute("Number"));
+            if (element.HasAttribute("LineItemOrder"))
+                item.LineItemOrder = XmlConvert.ToInt32(element.GetAttribute("LineItemOrder"));
             item.Description = element.GetAttribute("Description");
             item.productionStatus = (ProductionStatus)XmlConvert.ToInt32(element.GetAttribute("ProductionStatus"));
             item.LeadTime = XmlConvert.ToInt32(element.GetAttribute("LeadTime"));
