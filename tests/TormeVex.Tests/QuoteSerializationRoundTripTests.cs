@@ -73,5 +73,26 @@ namespace TormeVex.Tests
 
             Assert.Equal(new[] { 1, 2 }, loaded.LineItemMasters[0].LineItems.ConvertAll(item => item.LineItemOrder));
         }
+
+        [Fact]
+        public void AReturnLineOfAReopenedServiceOrderStillPointsAtTheLineItReturns()
+        {
+            // A service order's line points at its parent's line (CreateChildQuote); 293 marks it a return line when its
+            // quantity is negative, and on deleting it from the reopened quote clears the parent line's return flag
+            // only for a return line that names its source line and line items.
+            clsQuotation parent = new clsQuotation { QuotationID = System.Guid.NewGuid() };
+            clsLineItemMaster line = new clsLineItemMaster();
+            line.AddLineItem(new clsLineItem());
+            parent.AddLineItemMaster(line);
+            clsQuotation serviceOrder = parent.CreateChildQuote(ChildQuoteTypes.ServiceOrder, false);
+            serviceOrder.LineItemMasters[0].ReturnLIM = ReturnLIMTypes.ReturnLIM;
+
+            clsQuotation reopened = new clsQuotation();
+            reopened.LoadSerialization(serviceOrder.GetSerialization());
+
+            clsLineItemMaster returned = reopened.LineItemMasters[0];
+            Assert.Equal((ReturnLIMTypes.ReturnLIM, line.LineItemMasterID, line.LineItems[0].LineItemID),
+                (returned.ReturnLIM, returned.SourceLineItemMaster, returned.LineItems[0].SourceLineItem));
+        }
     }
 }

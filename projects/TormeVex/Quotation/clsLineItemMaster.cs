@@ -105,8 +105,8 @@ namespace TormeVex.Quotation
         }
 
         /// <summary>
-        /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields and its number lock as attributes (its drawing's primes in base64), a
-        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its place in its unit group, quantity, cancel state, configurator type and ID, special order flag, product and category codes, prices, modifiers, discounts, drawing and BOM
+        /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields, its number lock, source line and return state as attributes (its drawing's primes in base64), a
+        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its place in its unit group, source line item, quantity, cancel state, configurator type and ID, special order flag, product and category codes, prices, modifiers, discounts, drawing and BOM
         /// too, its sub-lines nested) and nested sub-lines.
         /// </summary>
         public string GetSerialization()
@@ -138,6 +138,8 @@ namespace TormeVex.Quotation
             master.SetAttribute("ProductKnowledgeVer", XmlConvert.ToString(ProductKnowledgeVer));
             master.SetAttribute("BrandID", XmlConvert.ToString(BrandID));
             master.SetAttribute("NumberLocked", XmlConvert.ToString(NumberLocked));
+            master.SetAttribute("SourceLineItemMaster", SourceLineItemMaster.ToString());
+            master.SetAttribute("ReturnLIM", XmlConvert.ToString((int)ReturnLIM));
             WriteDrawing(master, SerializedDrawingPrimes);
             foreach (string drawing in DrawingFileNames)
             {
@@ -162,6 +164,7 @@ namespace TormeVex.Quotation
             element.SetAttribute("ID", item.LineItemID.ToString());
             element.SetAttribute("Number", XmlConvert.ToString(item.Number));
             element.SetAttribute("LineItemOrder", XmlConvert.ToString(item.LineItemOrder));
+            element.SetAttribute("SourceLineItem", item.SourceLineItem.ToString());
             element.SetAttribute("Description", item.Description ?? string.Empty);
             element.SetAttribute("ProductionStatus", XmlConvert.ToString((int)item.productionStatus));
             element.SetAttribute("LeadTime", XmlConvert.ToString(item.LeadTime));
@@ -256,6 +259,11 @@ namespace TormeVex.Quotation
                 BrandID = XmlConvert.ToInt32(master.GetAttribute("BrandID"));
             if (master.HasAttribute("NumberLocked"))
                 NumberLocked = XmlConvert.ToBoolean(master.GetAttribute("NumberLocked"));
+            if (master.HasAttribute("ReturnLIM"))
+            {
+                SourceLineItemMaster = new Guid(master.GetAttribute("SourceLineItemMaster"));
+                ReturnLIM = (ReturnLIMTypes)XmlConvert.ToInt32(master.GetAttribute("ReturnLIM"));
+            }
             SerializedDrawingPrimes = ReadDrawing(master);
             LineItems.Clear();
             DrawingFileNames.Clear();
@@ -286,6 +294,8 @@ namespace TormeVex.Quotation
             item.Number = XmlConvert.ToInt32(element.GetAttribute("Number"));
             if (element.HasAttribute("LineItemOrder"))
                 item.LineItemOrder = XmlConvert.ToInt32(element.GetAttribute("LineItemOrder"));
+            if (element.HasAttribute("SourceLineItem"))
+                item.SourceLineItem = new Guid(element.GetAttribute("SourceLineItem"));
             item.Description = element.GetAttribute("Description");
             item.productionStatus = (ProductionStatus)XmlConvert.ToInt32(element.GetAttribute("ProductionStatus"));
             item.LeadTime = XmlConvert.ToInt32(element.GetAttribute("LeadTime"));
