@@ -105,8 +105,8 @@ namespace TormeVex.Quotation
         }
 
         /// <summary>
-        /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields as attributes (its drawing's primes in base64), a
-        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its quantity, cancel state, configurator type and ID, special order flag, product and category codes, prices, modifiers, discounts, drawing and BOM
+        /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields, its number lock, source line and return state as attributes (its drawing's primes in base64), a
+        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its place in its unit group, source line item, quantity, cancel state, configurator type and ID, special order flag, product and category codes, prices, modifiers, discounts, drawing and BOM
         /// too, its sub-lines nested) and nested sub-lines.
         /// </summary>
         public string GetSerialization()
@@ -137,6 +137,9 @@ namespace TormeVex.Quotation
             master.SetAttribute("PKVersionNumber", XmlConvert.ToString(PKVersionNumber));
             master.SetAttribute("ProductKnowledgeVer", XmlConvert.ToString(ProductKnowledgeVer));
             master.SetAttribute("BrandID", XmlConvert.ToString(BrandID));
+            master.SetAttribute("NumberLocked", XmlConvert.ToString(NumberLocked));
+            master.SetAttribute("SourceLineItemMaster", SourceLineItemMaster.ToString());
+            master.SetAttribute("ReturnLIM", XmlConvert.ToString((int)ReturnLIM));
             WriteDrawing(master, SerializedDrawingPrimes);
             foreach (string drawing in DrawingFileNames)
             {
@@ -160,6 +163,8 @@ namespace TormeVex.Quotation
             XmlElement element = doc.CreateElement("LineItem");
             element.SetAttribute("ID", item.LineItemID.ToString());
             element.SetAttribute("Number", XmlConvert.ToString(item.Number));
+            element.SetAttribute("LineItemOrder", XmlConvert.ToString(item.LineItemOrder));
+            element.SetAttribute("SourceLineItem", item.SourceLineItem.ToString());
             element.SetAttribute("Description", item.Description ?? string.Empty);
             element.SetAttribute("ProductionStatus", XmlConvert.ToString((int)item.productionStatus));
             element.SetAttribute("LeadTime", XmlConvert.ToString(item.LeadTime));
@@ -171,8 +176,8 @@ namespace TormeVex.Quotation
             element.SetAttribute("SpecialOrderUnit", XmlConvert.ToString(item.SpecialOrderUnit));
             element.SetAttribute("ProductCode", item.ProductCode ?? string.Empty);
             element.SetAttribute("CategoryCode", item.CategoryCode ?? string.Empty);
-            element.SetAttribute("Field1", item.ExtraFields[0] ?? string.Empty);
-            element.SetAttribute("Field2", item.ExtraFields[1] ?? string.Empty);
+            for (int i = 0; i < item.ExtraFields.Length; i++)
+                element.SetAttribute("Field" + (i + 1), item.ExtraFields[i] ?? string.Empty);
             foreach (string name in LineItemPrices)
             {
                 object value = typeof(clsLineItem).GetProperty(name).GetValue(item);
@@ -252,6 +257,13 @@ namespace TormeVex.Quotation
                 ProductKnowledgeVer = XmlConvert.ToInt32(master.GetAttribute("ProductKnowledgeVer"));
             if (master.HasAttribute("BrandID"))
                 BrandID = XmlConvert.ToInt32(master.GetAttribute("BrandID"));
+            if (master.HasAttribute("NumberLocked"))
+                NumberLocked = XmlConvert.ToBoolean(master.GetAttribute("NumberLocked"));
+            if (master.HasAttribute("ReturnLIM"))
+            {
+                SourceLineItemMaster = new Guid(master.GetAttribute("SourceLineItemMaster"));
+                ReturnLIM = (ReturnLIMTypes)XmlConvert.ToInt32(master.GetAttribute("ReturnLIM"));
+            }
             SerializedDrawingPrimes = ReadDrawing(master);
             LineItems.Clear();
             DrawingFileNames.Clear();
@@ -280,6 +292,10 @@ namespace TormeVex.Quotation
         {
             item.LineItemID = new Guid(element.GetAttribute("ID"));
             item.Number = XmlConvert.ToInt32(element.GetAttribute("Number"));
+            if (element.HasAttribute("LineItemOrder"))
+                item.LineItemOrder = XmlConvert.ToInt32(element.GetAttribute("LineItemOrder"));
+            if (element.HasAttribute("SourceLineItem"))
+                item.SourceLineItem = new Guid(element.GetAttribute("SourceLineItem"));
             item.Description = element.GetAttribute("Description");
             item.productionStatus = (ProductionStatus)XmlConvert.ToInt32(element.GetAttribute("ProductionStatus"));
             item.LeadTime = XmlConvert.ToInt32(element.GetAttribute("LeadTime"));
@@ -298,8 +314,8 @@ namespace TormeVex.Quotation
                 item.ProductCode = element.GetAttribute("ProductCode");
                 item.CategoryCode = element.GetAttribute("CategoryCode");
             }
-            item.ExtraFields[0] = element.GetAttribute("Field1");
-            item.ExtraFields[1] = element.GetAttribute("Field2");
+            for (int i = 0; i < item.ExtraFields.Length; i++)
+                item.ExtraFields[i] = element.GetAttribute("Field" + (i + 1));
             foreach (string name in LineItemPrices)
             {
                 PropertyInfo price = typeof(clsLineItem).GetProperty(name);

@@ -118,7 +118,7 @@ namespace TormeVex.Quotation
             return LineItemMasters.GetEnumerator();
         }
 
-        /// <summary>&lt;Quotation ...&gt; with the quote's own values and its user as attributes, its header, its contact and project owner, a &lt;LineItemMaster&gt; per line and an &lt;Attachment&gt; per attachment.</summary>
+        /// <summary>&lt;Quotation ...&gt; with the quote's own values, its user and its extra fields (Field1..Field10) as attributes, its header and special header data (a &lt;SpecialHeaderData Name Value&gt; each), its contact and project owner, a &lt;LineItemMaster&gt; per line and an &lt;Attachment&gt; per attachment.</summary>
         public string GetSerialization()
         {
             XmlDocument doc = new XmlDocument();
@@ -137,8 +137,17 @@ namespace TormeVex.Quotation
             }
             quote.SetAttribute("UserID", PIT.gUserID.ToString());
             quote.SetAttribute("MachineID", PIT.gMachineID.ToString());
+            for (int i = 0; i < ExtraFields.Length; i++)
+                if (ExtraFields[i] != null)
+                    quote.SetAttribute("Field" + (i + 1), ExtraFields[i]);
             if (QuoteHeader?.QuoteHeaderXML != null)
                 quote.AppendChild(doc.CreateElement("QuoteHeader")).InnerText = QuoteHeader.QuoteHeaderXML;
+            foreach (KeyValuePair<string, string> data in specialHeaderData)
+            {
+                XmlElement element = (XmlElement)quote.AppendChild(doc.CreateElement("SpecialHeaderData"));
+                element.SetAttribute("Name", data.Key);
+                element.SetAttribute("Value", data.Value);
+            }
             if (clientinfo != null)
                 quote.AppendChild(doc.CreateElement("ClientInfo")).InnerText = clientinfo.GetSerialization();
             if (ProjectOwner != null)
@@ -188,8 +197,12 @@ namespace TormeVex.Quotation
                 }
             if (quote.HasAttribute("UserID"))
                 PIT = new PersonalInfoTag { gUserID = new Guid(quote.GetAttribute("UserID")), gMachineID = new Guid(quote.GetAttribute("MachineID")) };
+            for (int i = 0; i < ExtraFields.Length; i++)
+                if (quote.HasAttribute("Field" + (i + 1)))
+                    ExtraFields[i] = quote.GetAttribute("Field" + (i + 1));
             LineItemMasters.Clear();
             QuoteAttachments.Clear();
+            specialHeaderData.Clear();
             foreach (XmlElement child in quote.ChildNodes)
             {
                 if (child.Name == "LineItemMaster")
@@ -210,6 +223,10 @@ namespace TormeVex.Quotation
                         clientinfo = contact;
                     else
                         ProjectOwner = contact;
+                }
+                else if (child.Name == "SpecialHeaderData")
+                {
+                    SetSpecialHeaderData(child.GetAttribute("Name"), child.GetAttribute("Value"));
                 }
                 else if (child.Name == "Attachment")
                 {
