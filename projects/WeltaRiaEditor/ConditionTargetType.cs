@@ -4,13 +4,9 @@ namespace WeltaRiaEditor
     {
         AU,
         AUS,
-        AllUnits,
-        AllUnitsSubUnits,
-        Any,
         AnyObject,
         AnySubObject,
         AnySubObjectOfAnyObject,
-        AnyUnitOrSubunit,
         Assembly,
         CheckMulls,
         CheckSinglePiece,
@@ -19,11 +15,21 @@ namespace WeltaRiaEditor
         MullIntersection,
         PassIfNoMatchingTarget,
         Single,
-        Subunit,
-        ThisUnitOrSubunit,
         US,
-        Unit,
-        UnitAndSubunits,
-        Window
+        // One "check where" target under the names its readers use: the rule builder (278) stores
+        // FirstObject/AnySubObject/AnySubObjectOfAnyObject/AnyObject (labelled this unit or
+        // subunit, any subunit in this unit, any unit subunit, any unit), the script generator
+        // (271) reads Window/UnitAndSubunits/AllUnitsSubUnits/AllUnits, the descriptions (277)
+        // Unit/Subunit/AnyUnitOrSubunit/Any, and SimpleRule's default is ThisUnitOrSubunit.
+        // In this order Mono prints the rule builder's names (they are exported by name).
+        ThisUnitOrSubunit = FirstObject,
+        Subunit = AnySubObject,
+        Window = FirstObject,
+        AllUnitsSubUnits = AnySubObjectOfAnyObject,
+        Any = AnyObject,
+        UnitAndSubunits = AnySubObject,
+        AllUnits = AnyObject,
+        AnyUnitOrSubunit = AnySubObjectOfAnyObject,
+        Unit = FirstObject
     }
 }

@@ -48,5 +48,21 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.Contains("For Each oW As AWindow in GetAllUnits()", script);
             Assert.Contains("Not (Not String.IsNullOrEmpty(oW.SeriesName) AndAlso oW.SeriesName.StartsWith(\"Alpha\"", script);
         }
+
+        [Fact]
+        public void ARuleBuiltToCheckThisUnitOrSubunitIsWrittenForTheWindowItself()
+        {
+            var rule = Call<RuleDefinition>("HideColonialWhereWhite");
+            rule.ConditionInformation.ConditionTarget = ConditionTargetType.FirstObject;
+
+            var filter = Call<WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering>("CompiledFilter", Call<string>("WindowFilterScript", rule));
+
+            var white = Call<WeltaRia.AWindow>("Unit", "White");
+            var black = Call<WeltaRia.AWindow>("Unit", "Black");
+            filter.WindowQuestionFiltering(white);
+            filter.WindowQuestionFiltering(black);
+            Assert.False(white.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+            Assert.True(black.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+        }
     }
 }
