@@ -16,8 +16,6 @@ namespace WeltaRiaEditor
         ConfiguratorContextCondition,
         CustomCalculationCondition,
         CustomConditionCondition,
-        CustomFunction,
-        CustomScript,
         CustomSizingCondition,
         DeepCopy,
         DetailDrawingCondition,
@@ -48,7 +46,6 @@ namespace WeltaRiaEditor
         [ConditionTypeDescriptor("<=", "<=")]
         LessThanOrEqual,
         Like,
-        LikeCondition,
         LookRowCondition,
         [ConditionTypeDescriptor("Mod", "%")]
         Modulus,
@@ -63,7 +60,6 @@ namespace WeltaRiaEditor
         NotEmpty,
         [ConditionTypeDescriptor("<>", "!=")]
         NotEqual,
-        NotLike,
         NotLikeCondition,
         [ConditionTypeDescriptor("Mod", "%")]
         NotModulus,
@@ -97,6 +93,14 @@ namespace WeltaRiaEditor
         WrappingHeightCondition,
         WrappingWidthCondition,
         and,
-        or
+        or,
+        // One relation under the names its readers use: the rule builder (278) gives Like/NotLike
+        // and reads them back as LikeCondition/NotLikeCondition; the script generator's question
+        // conditions (271) write CustomFunction (like) and CustomScript (not like) as a pattern
+        // search with the rule's search string. In this order Mono prints Like and NotLike.
+        NotLike = NotLikeCondition,
+        LikeCondition = Like,
+        CustomScript = NotLikeCondition,
+        CustomFunction = Like
     }
 }
