@@ -345,6 +345,19 @@ namespace WeltaRia
             return false;
         }
 
+        /// <summary>The unit this window belongs to (itself for a unit) and its sub-units, as the generated rules check "any subunit in this unit".</summary>
+        public WindowList GetParentWindowAndAllSubUnits()
+        {
+            AWindow unit = this;
+            while (unit.ParentWindow != null)
+                unit = unit.ParentWindow;
+            WindowList windows = new WindowList();
+            windows.Add(unit);
+            foreach (AWindow subUnit in unit.SubUnits)
+                windows.Add(subUnit);
+            return windows;
+        }
+
         /// <summary>The unit's sub-units whose names contain the text.</summary>
         public WindowList FindSubUnits(string NameContains)
         {

@@ -30,6 +30,24 @@ namespace WeltaRia
             return windows;
         }
 
+        /// <summary>
+        /// The units of every windowset and, after each unit, its sub-units, as the generated rules
+        /// check "any unit subunit"; the flags choose whether units and sub-units are listed.
+        /// </summary>
+        public WindowList GetAllWindowsAndSubunits(bool IncludeUnits, bool IncludeSubUnits)
+        {
+            WindowList windows = new WindowList();
+            foreach (AWindow unit in GetAllWindows())
+            {
+                if (IncludeUnits)
+                    windows.Add(unit);
+                if (IncludeSubUnits)
+                    foreach (AWindow subUnit in unit.SubUnits)
+                        windows.Add(subUnit);
+            }
+            return windows;
+        }
+
         /// <summary>The drawing of the group, as the render control's prime containers.</summary>
         public abstract ArrayList GetPrimeContainers();
 

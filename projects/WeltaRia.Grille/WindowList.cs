@@ -13,6 +13,12 @@ namespace WeltaRia
         {
         }
 
+        /// <summary>An empty list with room for the count given (the generated rules' empty unit lists).</summary>
+        public WindowList(int Capacity)
+        {
+            this.Capacity = Capacity;
+        }
+
         public WindowList(IEnumerable<AWindow> Windows)
         {
             foreach (AWindow window in Windows)

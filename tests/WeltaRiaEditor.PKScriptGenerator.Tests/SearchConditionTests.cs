@@ -66,6 +66,22 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         [Fact]
+        public void ARuleBuiltToCheckAnySubunitInThisUnitCompilesAndChecksTheUnitItself()
+        {
+            var rule = Call<RuleDefinition>("HideColonialWhereWhite");
+            rule.ConditionInformation.ConditionTarget = ConditionTargetType.AnySubObject;
+
+            var filter = Call<WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering>("CompiledFilter", Call<string>("WindowFilterScript", rule));
+
+            var white = Call<WeltaRia.AWindow>("Unit", "White");
+            var black = Call<WeltaRia.AWindow>("Unit", "Black");
+            filter.WindowQuestionFiltering(white);
+            filter.WindowQuestionFiltering(black);
+            Assert.False(white.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+            Assert.True(black.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+        }
+
+        [Fact]
         public void AQuestionLikeRuleHoldsWhereTheAnswerMatchesItsPattern()
         {
             var rule = Call<RuleDefinition>("HideColonialWhereWhite");
