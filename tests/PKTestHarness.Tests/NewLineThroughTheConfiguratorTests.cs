@@ -52,7 +52,7 @@ namespace PKTestHarness.Tests
                 .Invoke(null, new object[] { m_sFixture, m_sPKRoot });
             SQLiteConnection.ClearAllPools();
             // The fixture's local database is the client folder's, its configurator the one the harness lists.
-            File.Copy(m_sFixture + "BrabeRen.db3", Path.Combine(m_sApp, "Braberen.sdf"));
+            File.Copy(m_sFixture + "BrabeRen.db3", Path.Combine(m_sApp, "Braberen.sdf"), true);
             using (var connection = new SQLiteConnection("Data Source=" + Path.Combine(m_sApp, "Braberen.sdf")))
             using (var command = connection.CreateCommand())
             {
