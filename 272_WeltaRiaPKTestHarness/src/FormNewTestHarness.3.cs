@@ -724,7 +724,7 @@ namespace WeltaRia.PKTestHarness
 			oNewLineItemMaster.CallConfiguratorOnQtyChange = false;
 			oNewLineItemMaster.BrandID = ((TormeVex.Brands.Brand)cboBrands.Items[cboBrands.SelectedIndex]).BrandID;
             oNewLineItemMaster.UnitConfiguration = unitConfigXml;
-            oNewLineItemMaster.ConfiguratorClass = isSunRoom ? ConfiguratorClasses.WindowAndDoor : ConfiguratorClasses.SingleWindow;
+            oNewLineItemMaster.ConfiguratorClass = isSunRoom ? ConfiguratorClasses.SunRoom : ConfiguratorClasses.WindowAndDoor;
 
             ConfiguratorStructPP oStruct = ((ConfiguratorStructPP)this.comboBoxPKVersion.SelectedItem).Clone();
             oStruct.ClassToLoad = oNewLineItemMaster.ConfiguratorClass;
