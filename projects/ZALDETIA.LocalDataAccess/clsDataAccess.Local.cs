@@ -115,7 +115,7 @@ namespace ZALDETIA.LocalDataAccess
             clsQuotation stored = new clsQuotation();
             string serialization = ReadZipped(file);
             stored.LoadSerialization(serialization);
-            LoadQuoteFields(serialization, oQD);
+            LoadQuotePreferences(serialization, oQD);
             if (!LoadLines)
             {
                 stored.LineItemMasters.Clear();
@@ -149,7 +149,6 @@ namespace ZALDETIA.LocalDataAccess
                 line.LoadXml(master.GetSerialization());
                 doc.DocumentElement.AppendChild(doc.ImportNode(line.DocumentElement, true));
             }
-            SaveQuoteFields(quote, doc.DocumentElement);
             File.WriteAllBytes(QuoteFileName(msSavePath, quote.QuotationID), Zip.ZipData(doc.OuterXml, cPassword));
             foreach (clsLineItemMaster master in quote.LineItemMasters)
             {
@@ -157,31 +156,12 @@ namespace ZALDETIA.LocalDataAccess
             }
         }
 
-        /// <summary>Puts the quote's extra fields on the quote file's root, beside what its serialization holds (its values, user and header).</summary>
-        private static void SaveQuoteFields(clsQuotation quote, XmlElement root)
-        {
-            for (int i = 0; i < quote.ExtraFields.Length; i++)
-            {
-                if (quote.ExtraFields[i] != null)
-                {
-                    root.SetAttribute("Field" + (i + 1), quote.ExtraFields[i]);
-                }
-            }
-        }
-
-        /// <summary>Gives the quote the extra fields that SaveQuoteFields put on the quote file's root, and its preferences from their text.</summary>
-        private static void LoadQuoteFields(string serialization, clsQuotation quote)
+        /// <summary>Gives the quote its preferences from their text on the quote file's root (its extra fields come with its serialization).</summary>
+        private static void LoadQuotePreferences(string serialization, clsQuotation quote)
         {
             XmlDocument doc = new XmlDocument();
             doc.LoadXml(serialization);
             XmlElement root = doc.DocumentElement;
-            for (int i = 0; i < quote.ExtraFields.Length; i++)
-            {
-                if (root.HasAttribute("Field" + (i + 1)))
-                {
-                    quote.ExtraFields[i] = root.GetAttribute("Field" + (i + 1));
-                }
-            }
             // The preferences saved as text come back as the list the configurator reads, as the server loads a client's.
             string preferences = root.GetAttribute(nameof(clsQuotation.ConfiguratorPreferencesXML));
             if (!string.IsNullOrEmpty(preferences))
