@@ -85,9 +85,9 @@ namespace WeltaRiaEditor.Data
                     -1,
                     AssemblyID,
                     PartID,
-                    InstructionID,
-                    PartInstructionID,
                     RoutingCodeID,
+                    PartInstructionID,
+                    InstructionID,
                     true);
             }
         }
