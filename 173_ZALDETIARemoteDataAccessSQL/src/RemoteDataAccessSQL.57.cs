@@ -758,11 +758,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // keeps its default.
                     if (template.Type == PKAutomationTemplateTypeEnum.PKTesting)
                     {
-                        reports = GetAllConformanceTestActiveReports();
+                        reports = GetAllPKTestActiveReports();
                     }
                     else
                     {
-                        reports = GetAllPKTestActiveReports();
+                        reports = GetAllConformanceTestActiveReports();
                     }
 
                     int reportID = reader.GetInt32(8);
