@@ -24,6 +24,8 @@ namespace WeltaRia
             SourceAssessment = Enum(node, "SourceAssessment", AssessmentOfSource.Undetermined);
             bXOffSetOverRide = Bool(node, "xoffsetoverride", false);
             bYOffSetOverRide = Bool(node, "yoffsetoverride", false);
+            Guid xOffSetRefID = Id(node, "xoffsetrefid", Guid.Empty);
+            oXOffSetRef = xOffSetRefID == Guid.Empty ? null : ParentWindowGroup?.WindowSets.Find(ws => ws.ID == xOffSetRefID);
             bShowStartXInDec = Bool(node, "showstartxindec", false);
             bShowStartYInDec = Bool(node, "showstartyindec", false);
             if (node["gridpositions"] != null)

@@ -115,6 +115,27 @@ namespace WeltaRia.WindowClassLibrary.Tests
         }
 
         [Fact]
+        public void ASetsXOffsetReferenceLoadsBackAndIsSavedAgain()
+        {
+            WindowGroup group = MakeGroup(out Windowset set, out Mull mull);
+            Windowset second = new Windowset { LibraryObject = m_oLibrary, ParadigmPlusAppConfig = m_oConfig, WSID = 8, Name = "Single", DisplayName = "Single", SeriesName = "S100", ParentWindowGroup = group };
+            group.WindowSets.Add(second);
+            XmlDocument saved = new XmlDocument();
+            saved.LoadXml(group.GetSerialization(false, false, 1, new PKSerializationParams()));
+            XmlElement reference = saved.CreateElement("xoffsetrefid");
+            reference.SetAttribute("Value", set.ID.ToString());
+            saved.GetElementsByTagName("windowset")[1].AppendChild(reference);
+
+            WindowGroup loaded = new WindowGroup { LibraryObject = m_oLibrary, ParadigmPlusAppConfig = m_oConfig };
+            loaded.LoadSerialization(saved.OuterXml, false);
+
+            XmlDocument again = new XmlDocument();
+            again.LoadXml(loaded.GetSerialization(false, false, 1, new PKSerializationParams()));
+            XmlElement secondSet = (XmlElement)again.GetElementsByTagName("windowset")[1];
+            Assert.Equal(set.ID.ToString(), secondSet["xoffsetrefid"]?.GetAttribute("Value"));
+        }
+
+        [Fact]
         public void MovingTheMullRecomputesTheWindowWidths()
         {
             WindowGroup group = MakeGroup(out Windowset set, out Mull mull);
