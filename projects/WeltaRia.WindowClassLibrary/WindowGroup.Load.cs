@@ -67,6 +67,8 @@ namespace WeltaRia
                 windowset.ParentWindowGroup = this;
                 ((Windowset)windowset).LoadSerialization(node);
             }
+            foreach (XmlNode node in Items(root, "windowsets", "windowset"))
+                (WindowSets.Find(ws => ws.ID == Id(node, "id", Guid.Empty)) as Windowset)?.LinkXOffSetRef(node);
 
             if (NewLineItemIDs)
                 ID = Guid.NewGuid();

@@ -24,8 +24,6 @@ namespace WeltaRia
             SourceAssessment = Enum(node, "SourceAssessment", AssessmentOfSource.Undetermined);
             bXOffSetOverRide = Bool(node, "xoffsetoverride", false);
             bYOffSetOverRide = Bool(node, "yoffsetoverride", false);
-            Guid xOffSetRefID = Id(node, "xoffsetrefid", Guid.Empty);
-            oXOffSetRef = xOffSetRefID == Guid.Empty ? null : ParentWindowGroup?.WindowSets.Find(ws => ws.ID == xOffSetRefID);
             bShowStartXInDec = Bool(node, "showstartxindec", false);
             bShowStartYInDec = Bool(node, "showstartyindec", false);
             if (node["gridpositions"] != null)
@@ -101,6 +99,13 @@ namespace WeltaRia
             }
             LibraryObject?.RunWindowsetInitialSetup("LoadWindowsetPKSerialization", this, node);
             bLoadingWindowset = false;
+        }
+
+        /// <summary>Points the set's X offset reference at the group's set of the saved ID, once the group's sets are all read.</summary>
+        internal void LinkXOffSetRef(XmlNode node)
+        {
+            Guid id = Id(node, "xoffsetrefid", Guid.Empty);
+            oXOffSetRef = id == Guid.Empty ? null : ParentWindowGroup?.WindowSets.Find(ws => ws.ID == id);
         }
 
         /// <summary>Points a side's mull list at the mulls of the pool whose IDs the element lists.</summary>

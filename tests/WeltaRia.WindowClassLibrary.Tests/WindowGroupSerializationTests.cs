@@ -123,16 +123,16 @@ namespace WeltaRia.WindowClassLibrary.Tests
             XmlDocument saved = new XmlDocument();
             saved.LoadXml(group.GetSerialization(false, false, 1, new PKSerializationParams()));
             XmlElement reference = saved.CreateElement("xoffsetrefid");
-            reference.SetAttribute("Value", set.ID.ToString());
-            saved.GetElementsByTagName("windowset")[1].AppendChild(reference);
+            reference.SetAttribute("Value", second.ID.ToString());
+            saved.GetElementsByTagName("windowset")[0].AppendChild(reference);
 
             WindowGroup loaded = new WindowGroup { LibraryObject = m_oLibrary, ParadigmPlusAppConfig = m_oConfig };
             loaded.LoadSerialization(saved.OuterXml, false);
 
             XmlDocument again = new XmlDocument();
             again.LoadXml(loaded.GetSerialization(false, false, 1, new PKSerializationParams()));
-            XmlElement secondSet = (XmlElement)again.GetElementsByTagName("windowset")[1];
-            Assert.Equal(set.ID.ToString(), secondSet["xoffsetrefid"]?.GetAttribute("Value"));
+            XmlElement firstSet = (XmlElement)again.GetElementsByTagName("windowset")[0];
+            Assert.Equal(second.ID.ToString(), firstSet["xoffsetrefid"]?.GetAttribute("Value"));
         }
 
         [Fact]
