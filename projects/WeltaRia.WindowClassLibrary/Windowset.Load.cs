@@ -101,6 +101,13 @@ namespace WeltaRia
             bLoadingWindowset = false;
         }
 
+        /// <summary>Points the set's X offset reference at the group's set of the saved ID, once the group's sets are all read.</summary>
+        internal void LinkXOffSetRef(XmlNode node)
+        {
+            Guid id = Id(node, "xoffsetrefid", Guid.Empty);
+            oXOffSetRef = id == Guid.Empty ? null : ParentWindowGroup?.WindowSets.Find(ws => ws.ID == id);
+        }
+
         /// <summary>Points a side's mull list at the mulls of the pool whose IDs the element lists.</summary>
         internal static void LinkMulls(XmlNode node, string list, string item, MullList side, MullList pool)
         {
