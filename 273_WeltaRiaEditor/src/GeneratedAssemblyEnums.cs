@@ -362,8 +362,10 @@ namespace WeltaRiaEditor
         ValueNotInOptionCollection,
         // 278, 271, 239: members of another version
         NonRestConfigurationOption,
-        AnsweredType,
-        NotAnsweredType,
+        // The condition control's save reads a question row's tag number (1 list, 2 free text,
+        // 3 free numeric) under these names and keeps a free answer in AnswerValue.
+        AnsweredType = FreeText,
+        NotAnsweredType = FreeNumeric,
         Answer = MultiChoiceAnswer,
         AnswerName = MultiChoiceAnswer,
         Combo = MultiChoiceAnswer,

@@ -47,5 +47,23 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
             Assert.Equal(new object[] { StandardWindowLocations.LeftFlank, SimpleRule.PCONF_NULL, SimpleRule.SUTYPE_NULL },
                 new object[] { rule.ConditionInformation.WindowLocation, rule.ConditionInformation.ProductConfiguration, rule.ConditionInformation.SubUnitType });
         }
+
+        [Fact]
+        public void AFreeTextQuestionLikeRowKeepsItsPatternAsTheAnswerTheGeneratorReads()
+        {
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.PriceModifier, GroupName = "Mulls", PriceModType = PriceModTypes.PerMull, ActionInformation = new PricingRuleAction(),
+                ConditionInformation = new SimpleRule { RuleConditionSearchString = "Bl*", Source = new SimpleRuleQuestion { Type = SimpleRuleQuestionTypes.Window, QuestionConditionType = QuestionConditionTypes.FreeText,
+                    QuestionID = System.Guid.NewGuid(), GroupName = "Window", QuestionName = "Color", AnswerValue = "Bl*" } } };
+            rule.ConditionInformation.ConditionTypes.SourceQuestionCondition = ConditionTypes.Like;
+            var form = new Forms.RuleDetailsForm(false, WeltaRiaEditor.Tests.EditorMemory.Editor());
+            form.Show();
+            form.SourceRuleDefinition = rule;
+
+            Assert.Null(MessageBoxCloser.Run(() => ((Button)form.Controls.Find("btnSave", true).Single()).PerformClick()));
+            Assert.Equal(DialogResult.OK, form.DialogResult);
+            var source = rule.ConditionInformation.Source;
+            Assert.Equal(new object[] { QuestionConditionTypes.FreeText, "Bl*", "Bl*", ConditionTypes.Like },
+                new object[] { source.QuestionConditionType, source.AnswerValue, rule.ConditionInformation.RuleConditionSearchString, rule.ConditionInformation.ConditionTypes.SourceQuestionCondition });
+        }
     }
 }

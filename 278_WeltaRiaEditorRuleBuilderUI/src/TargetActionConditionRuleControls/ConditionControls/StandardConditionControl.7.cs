@@ -435,9 +435,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
                                     conditionType = standardCondition.Source.QuestionConditionType;
 
-                                    // The value goes to AnswerName for an equals check and to
-                                    // AnswerValue for answered and not-answered checks. Other
-                                    // condition types do not store the cell value on Source.
+                                    // The value goes to AnswerName for a list question and to
+                                    // AnswerValue for a free text or free numeric one (AnsweredType,
+                                    // NotAnsweredType), a Like pattern included.
                                     switch (conditionType)
                                     {
                                         case QuestionConditionTypes.EqualToAnswerType:
