@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Resources;
 using TormeVex;
 
@@ -114,7 +115,8 @@ namespace WeltaRiaEditor
             }
 
             List<EnumComboBox<TEnum>> viewOptions = new List<EnumComboBox<TEnum>>();
-            foreach (TEnum loopMode in Enum.GetValues(typeof(TEnum)))
+            // One entry a value: an enum's aliases share their value and would list it again.
+            foreach (TEnum loopMode in Enum.GetValues(typeof(TEnum)).Cast<TEnum>().Distinct())
             {
                 if (!exceptionList.Contains(loopMode))
                 {

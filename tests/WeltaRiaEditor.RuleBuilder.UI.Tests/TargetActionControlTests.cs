@@ -31,6 +31,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 Assert.Equal("Mulls", name.Text);
                 Assert.Equal(PriceModTypes.PerMull, (PriceModTypes)(TormeVex.EnumUIWrapper<PriceModTypes>)types.SelectedItem);
                 Assert.DoesNotContain(types.Items.Cast<TormeVex.EnumUIWrapper<PriceModTypes>>(), w => w.Value == PriceModTypes.SumOfItems);
+                // Each type once, though the generator's names for some are aliases of theirs.
+                Assert.Equal(types.Items.Cast<TormeVex.EnumUIWrapper<PriceModTypes>>().Select(w => w.Value).Distinct().Count(), types.Items.Count);
 
                 name.Text = "Glass";
                 types.SelectedItem = types.Items.Cast<TormeVex.EnumUIWrapper<PriceModTypes>>().First(w => w.Value == PriceModTypes.PerGlass);

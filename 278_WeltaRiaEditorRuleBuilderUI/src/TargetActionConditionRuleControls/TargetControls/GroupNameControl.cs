@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Windows.Forms;
 
 using WeltaRiaEditor.PKToolsBusinessLogic;
@@ -32,7 +33,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
             {
                 // Clearing first keeps repeated loads from adding each price-change type twice.
                 this.cboModType.Items.Clear();
-                foreach (PriceModTypes type in Enum.GetValues(typeof(PriceModTypes)))
+                // One entry a type: the generator's names for some are aliases sharing their value.
+                foreach (PriceModTypes type in Enum.GetValues(typeof(PriceModTypes)).Cast<PriceModTypes>().Distinct())
                 {
                     // SumOfItems and SumOfItemsOrMsrp are never offered here, so a rule that
                     // already holds one of them loads with no price-change type selected.
