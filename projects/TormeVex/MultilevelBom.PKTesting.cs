@@ -6,8 +6,8 @@ using System.Xml;
 namespace TormeVex
 {
     /// <summary>
-    /// A multi-level bill as its stored XML (multilevelbom: name, bomassemblytype, value, specialorder,
-    /// rush, description, instructions, child multilevelboms, parts), the place it was loaded from, and
+    /// A multi-level bill as its stored XML (multilevelbom: name, bomassemblytype as its number, value, specialorder,
+    /// rush, description, instructions (name, value, type as its number), child multilevelboms, parts), the place it was loaded from, and
     /// the order PK testing sorts bills in before it compares them.
     /// </summary>
     public partial class MultilevelBom : IComparable
@@ -34,7 +34,7 @@ namespace TormeVex
         {
             writer.WriteStartElement("multilevelbom");
             writer.WriteElementString("name", Name ?? "");
-            writer.WriteElementString("bomassemblytype", BomAssemblyType.ToString());
+            writer.WriteElementString("bomassemblytype", ((int)BomAssemblyType).ToString(CultureInfo.InvariantCulture));
             writer.WriteElementString("value", Value.ToString(CultureInfo.InvariantCulture));
             writer.WriteElementString("specialorder", SpecialOrder.ToString());
             writer.WriteElementString("rush", Rush.ToString());
@@ -69,6 +69,7 @@ namespace TormeVex
                 writer.WriteStartElement("instruction");
                 writer.WriteElementString("name", instruction.Name ?? "");
                 writer.WriteElementString("value", Convert.ToString(instruction.Value, CultureInfo.InvariantCulture) ?? "");
+                writer.WriteElementString("type", ((int)instruction.InstructionType).ToString(CultureInfo.InvariantCulture));
                 writer.WriteEndElement();
             }
             writer.WriteEndElement();
@@ -128,7 +129,9 @@ namespace TormeVex
             {
                 foreach (XmlNode instruction in instructionsNode.ChildNodes)
                 {
-                    instructions.Add(new MultilevelBomInstruction(Text(instruction, "name"), Text(instruction, "value")));
+                    InstructionTypes type;
+                    Enum.TryParse(Text(instruction, "type"), out type);
+                    instructions.Add(new MultilevelBomInstruction(Text(instruction, "name"), Text(instruction, "value"), type));
                 }
             }
         }

@@ -191,15 +191,23 @@ namespace WeltaRia.BusinessLogic.Tests
             var frame = new MultilevelBom("Frame", 2);
             frame.Parts.Add(new MultilevelBomPart("P-100", 4));
             unit.CommonDLL.MultiLevelBOM.Add(frame);
+            var window = new Window();
+            window.MultiLevelBOM.Add(new MultilevelBom("Sash", 2) { BomAssemblyType = BomAssemblyTypes.Sash });
+            ((MultilevelBom)window.MultiLevelBOM[0]).Instructions.Add(new MultilevelBomInstruction("Width", 30, InstructionTypes.CutLength));
+            unit.Windows.Add(window);
             group.mullWindowGroups.Add(unit);
 
-            var bom = XElement.Parse(BusinessLogicDEC.GetMultiBOMXML(group));
+            // The document as the readers of a line's bill take it (MultiLevelBillOfMaterials/LineItemBOMs/LineItemBOM).
+            var xml = BusinessLogicDEC.GetMultiBOMXML(group);
+            var line = Assert.Single(MultilevelBom.GetMultilevelBillOfMaterialsForLine(xml));
 
-            var assembly = bom.Element("Unit").Element("Assembly");
-            Assert.Equal(unit.ID.ToString(), (string)bom.Element("Unit").Attribute("ID"));
-            Assert.Equal("Frame", (string)assembly.Attribute("Name"));
-            Assert.Equal("P-100", (string)assembly.Element("Part").Attribute("ID"));
-            Assert.Equal(4d, (double)assembly.Element("Part").Attribute("Value"));
+            Assert.Equal(unit.ID.ToString(), line.LineItemID);
+            var common = (MultilevelBom)Assert.Single(line.CommonAssemblies);
+            Assert.Equal(("Frame", "P-100", 4d), (common.Name, ((MultilevelBomPart)common.Parts[0]).ID, ((MultilevelBomPart)common.Parts[0]).Value));
+            var sash = (MultilevelBom)Assert.Single(Assert.Single(line.WindowAssemblies));
+            Assert.Equal(("Sash", BomAssemblyTypes.Sash, InstructionTypes.CutLength), (sash.Name, sash.BomAssemblyType, sash.Instructions["Width"].InstructionType));
+            // 087 stores an assembly's type as the number it parses.
+            Assert.Equal("5", XElement.Parse(xml).Element("LineItemBOMs").Element("LineItemBOM").Element("Windows").Element("Window").Element("BOMS").Element("BOM").Element("multilevelbom").Element("bomassemblytype").Value);
         }
 
         [Fact]

@@ -34,24 +34,26 @@ namespace ZALDETIA.CallOldParadigm.Tests
             try
             {
                 CallConfigurator callConfigurator = (CallConfigurator)Helper("ConfiguratorOverABrand").Invoke(null, new object[] { folder, pkRoot });
-                // The brand's PK library 240: each window's sash in its colour, the common's frame after the windows' assemblies.
+                // The brand's PK library 240: each window's sash in its colour, the common's frame.
                 Helper("CompilePK").Invoke(null, new object[] { Path.Combine(pkRoot, "PK101", "library", "PK240.dll"),
                     "namespace WeltaRia.PKLibrary { public class BillOfMaterials : WeltaRia.AVSAPKLibrary { " +
                     "public void CSAfterWindowBOMCalculated(WeltaRia.AWindow window) { TormeVex.MultilevelBom sash = new TormeVex.MultilevelBom(\"Sash\", 2); " +
                     "sash.Parts.Add(new TormeVex.MultilevelBomPart(\"SASH-\" + window.QuestionGroups.FindQuestion(\"COLOR\").CurrentAnswer.BackendName, 2)); window.MultiLevelBOM.Add(sash); } " +
-                    "public void CSAfterCommonBOMCalculated(WeltaRia.AVSACommon common) { foreach (WeltaRia.AWindow window in common.Windows) common.MultiLevelBOM.AddRange(window.MultiLevelBOM); " +
+                    "public void CSAfterCommonBOMCalculated(WeltaRia.AVSACommon common) { " +
                     "TormeVex.MultilevelBom frame = new TormeVex.MultilevelBom(\"Frame\", 1); frame.Parts.Add(new TormeVex.MultilevelBomPart(\"FR-100\", 4)); common.MultiLevelBOM.Add(frame); } " +
                     "public void CSAfterBOMCalculated() { } } }" });
                 CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
                 Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
                 Guid unit = parameters.LineItemMaster.LineItems[0].LineItemID;
 
-                // Asked twice, the bill is made anew each time.
+                // Asked twice, the bill is made anew each time; each line item's bill is its LineItemBOM, read as 044's cost export reads it.
                 callConfigurator.GenerateBOM(parameters.LineItemMaster);
-                Assert.Equal("<MultiLevelBOM><LineItem ID=\"" + unit + "\"><Unit ID=\"" + unit + "\">" +
-                             "<Assembly Name=\"Sash\" Value=\"2\"><Part ID=\"SASH-WHITE\" Value=\"2\" /></Assembly>" +
-                             "<Assembly Name=\"Frame\" Value=\"1\"><Part ID=\"FR-100\" Value=\"4\" /></Assembly></Unit></LineItem></MultiLevelBOM>",
-                             callConfigurator.GenerateBOM(parameters.LineItemMaster));
+                TormeVex.MultilevelBomWrapper line = Assert.Single(TormeVex.MultilevelBom.GetMultilevelBillOfMaterialsForLine(callConfigurator.GenerateBOM(parameters.LineItemMaster)));
+                Assert.Equal(unit.ToString(), line.LineItemID);
+                TormeVex.MultilevelBom frame = (TormeVex.MultilevelBom)Assert.Single(line.CommonAssemblies);
+                Assert.Equal(("Frame", "FR-100", 4d), (frame.Name, ((TormeVex.MultilevelBomPart)frame.Parts[0]).ID, ((TormeVex.MultilevelBomPart)frame.Parts[0]).Value));
+                TormeVex.MultilevelBom sash = (TormeVex.MultilevelBom)Assert.Single(Assert.Single(line.WindowAssemblies));
+                Assert.Equal(("Sash", 2d, "SASH-WHITE"), (sash.Name, sash.Value, ((TormeVex.MultilevelBomPart)sash.Parts[0]).ID));
             }
             finally
             {

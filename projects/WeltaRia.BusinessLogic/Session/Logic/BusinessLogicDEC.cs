@@ -142,27 +142,27 @@ namespace WeltaRia.BusinessLogic
                    || windowGroup.WindowSets[0].Windows.Cast<AWindow>().Select(w => w.WrappingQAGroup == null ? (int?)null : w.WrappingQAGroup.GroupID).Distinct().Count() <= 1;
         }
 
-        /// <summary>The bill of materials of each unit of the group: its assemblies with their parts and quantities.</summary>
+        /// <summary>The bill of materials of the group, each unit's as its line item's BOM (MultiLevelBillOfMaterials/LineItemBOMs/LineItemBOM).</summary>
         public static string GetMultiBOMXML(AWindowGroup windowGroup)
         {
-            var root = new XElement("MultiLevelBOM");
-            foreach (var unit in windowGroup.mullWindowGroups.Where(m => m.CommonDLL != null))
-            {
-                root.Add(GetUnitBOM(unit));
-            }
-            return root.ToString(SaveOptions.DisableFormatting);
+            return new XElement("MultiLevelBillOfMaterials", new XElement("LineItemBOMs",
+                windowGroup.mullWindowGroups.Where(m => m.CommonDLL != null).Select(GetUnitBOM))).ToString(SaveOptions.DisableFormatting);
         }
 
-        /// <summary>A unit's bill of materials: its common's assemblies with their parts and quantities.</summary>
+        /// <summary>
+        /// A unit's bill of materials as its line item's BOM: LineItemBOM, the line item's ID as Value and Multi set, its
+        /// common's assemblies under CommonBOMS and each window's under Windows/Window/BOMS, each a multilevelbom in a BOM.
+        /// </summary>
         internal static XElement GetUnitBOM(AMullWindowGroup unit)
         {
-            var unitElement = new XElement("Unit", new XAttribute("ID", unit.ID));
-            foreach (TormeVex.MultilevelBom assembly in unit.CommonDLL.MultiLevelBOM)
-            {
-                unitElement.Add(new XElement("Assembly", new XAttribute("Name", assembly.Name ?? string.Empty), new XAttribute("Value", assembly.Value),
-                    assembly.Parts.Cast<TormeVex.MultilevelBomPart>().Select(p => new XElement("Part", new XAttribute("ID", p.ID ?? string.Empty), new XAttribute("Value", p.Value)))));
-            }
-            return unitElement;
+            return new XElement("LineItemBOM", new XAttribute("Value", unit.ID), new XAttribute("Multi", "True"),
+                new XElement("CommonBOMS", BOMs(unit.CommonDLL.MultiLevelBOM)),
+                new XElement("Windows", unit.Windows.Cast<AWindow>().Select(w => new XElement("Window", new XElement("BOMS", BOMs(w.MultiLevelBOM))))));
+        }
+
+        private static IEnumerable<XElement> BOMs(TormeVex.MultilevelBomList assemblies)
+        {
+            return assemblies.Cast<TormeVex.MultilevelBom>().Select(b => new XElement("BOM", XElement.Parse(b.GetSerialization())));
         }
 
         /// <summary>
