@@ -91,10 +91,11 @@ Partial Public Class BillOfMaterials_Hardware_Misc
 
         Dim FrameScrewColor As String = ""
 
-        ' A key not listed leaves the suffix empty, and the instance strings below then carry
-        ' only their prefix.
+        ' Select Case takes the first matching Case, so "Silver | Cloud" gets "3". A key not
+        ' listed leaves the suffix empty, and the instance strings below then carry only their
+        ' prefix.
         Select Case TotalMembers
-            Case "Cloud", "Moondance | Cloud"
+            Case "Cloud", "Silver | Cloud", "Moondance | Cloud"
                 FrameScrewColor = "3"
             Case "Midnight | Cloud"
                 FrameScrewColor = "3M0"
