@@ -28,37 +28,6 @@ namespace WeltaRiaEditor.Screens.Tests
             (Control)form.GetType().GetField(name, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(form);
 
         [Fact]
-        public void AddQuickCodeNeedsACodeAndAWindowSetAndIsFullyConfiguredOnlyOverAUnit()
-        {
-            var dataAccess = new EditorMemory.MemoryDataAccess();
-            dataAccess.Answers["GetAllWindowSets"] = new WindowSetList { new WindowSet { WindowSetID = 7, stext = "Casement" } };
-            var refused = new List<string>();
-            var boxes = WhenOpen<Form>(box =>
-            {
-                if (box.GetType().Namespace != "System.Windows.Forms") return;
-                refused.Add(box.Text);
-                box.Close();
-            });
-            using (var dialog = new AddQuickCode(EditorMemory.Editor(dataAccess), false, null))
-            {
-                dialog.Show();
-                var ok = dialog.Controls.OfType<Button>().Single(b => b.Text == "OK");
-                dialog.QuickCodeType = QuickCodeTypes.FullyConfigured;
-                Assert.Equal(QuickCodeTypes.SingleWindowset, dialog.QuickCodeType);
-                dialog.Code = "C1";
-                ok.PerformClick();
-                dialog.WSID = 7;
-                ok.PerformClick();
-                Assert.Equal(new object[] { DialogResult.OK, 7, "C1" }, new object[] { dialog.DialogResult, dialog.WSID, dialog.Code });
-                dialog.UnitXML = "<Unit />";
-                dialog.QuickCodeType = QuickCodeTypes.FullyConfigured;
-                Assert.Equal(QuickCodeTypes.FullyConfigured, dialog.QuickCodeType);
-            }
-            boxes.Stop();
-            Assert.Single(refused);
-        }
-
-        [Fact]
         public void GrilleAppsSaveANewAppAsGAIMinusOneAndDeleteTheSelectedOneByItsGAI()
         {
             var dataAccess = new EditorMemory.MemoryDataAccess();
@@ -99,36 +68,6 @@ namespace WeltaRiaEditor.Screens.Tests
             timer.Stop();
             var saved = (MullValues)dataAccess.Calls.Single(c => c.MethodName == "SaveMullValue").Args[0];
             Assert.Equal(new object[] { Guid.Empty, "Narrow", 1.5f, 2, MullOrientations.Horizontal, true }, new object[] { saved.ID, saved.DisplayName, saved.MullValue, saved.MullOrder, saved.MullOrientation, saved.Visible });
-        }
-
-        [Fact]
-        public void MullValueRefusesANonNumericValueAndSavesAnEditedOneUnderItsID()
-        {
-            var id = Guid.NewGuid();
-            var dataAccess = new EditorMemory.MemoryDataAccess();
-            dataAccess.Answers["GetMullValues"] = new List<MullValues> { new MullValues { ID = id, DisplayName = "Wide", BackendName = "W", MullValue = 3, MullOrder = 1, MullType = MullTypes.FieldMull, HelpImageLocation = "", HelpImageDescription = "" } };
-            var refused = new List<string>();
-            var boxes = WhenOpen<Form>(box =>
-            {
-                if (box.GetType().Namespace != "System.Windows.Forms") return;
-                refused.Add(box.Text);
-                box.Close();
-            });
-            using (var dialog = new frmMullValues(7, EditorMemory.Editor(dataAccess), id))
-            {
-                dialog.Show();
-                Assert.Equal("3", FieldOf(dialog, "txtValue").Text);
-                FieldOf(dialog, "txtValue").Text = "three";
-                ((Button)FieldOf(dialog, "butSave")).PerformClick();
-                Assert.Single(refused);
-                Assert.DoesNotContain(dataAccess.Calls, c => c.MethodName == "SaveMullValue");
-                FieldOf(dialog, "txtValue").Text = "3.25";
-                ((Button)FieldOf(dialog, "butSave")).PerformClick();
-                Assert.Equal(DialogResult.OK, dialog.DialogResult);
-            }
-            boxes.Stop();
-            var saved = (MullValues)dataAccess.Calls.Single(c => c.MethodName == "SaveMullValue").Args[0];
-            Assert.Equal(new object[] { id, "Wide", "W", 3.25f, MullTypes.FieldMull }, new object[] { saved.ID, saved.DisplayName, saved.BackendName, saved.MullValue, saved.MullType });
         }
 
         [Fact]

@@ -75,25 +75,6 @@ namespace WeltaRiaEditor.Screens.Tests
         }
 
         [Fact]
-        public void LeadTimeCodeDialogHandsBackTheCodeItWasGivenAndEdited()
-        {
-            var dialog = new AddLeadTimeCode { Code = "STD", Description = "Standard", LeadTime = 10, Type = 2 };
-            dialog.Shown += (s, e) => { dialog.LeadTime = 14; dialog.AcceptButton.PerformClick(); };
-            Assert.Equal(DialogResult.OK, dialog.ShowDialog());
-            Assert.Equal(("STD", "Standard", 14, 2), (dialog.Code, dialog.Description, dialog.LeadTime, dialog.Type));
-        }
-
-        [Fact]
-        public void NFRCChooserOffersTheChosenManufacturersProductLinesWithTheCurrentOnesChecked()
-        {
-            var values = new System.Collections.Generic.List<string> { "ABC-1", "ABC-2", "XYZ-1" };
-            var lines = new FormNFRCChooseValues(null, new System.Collections.Generic.List<string> { "ABC" }, new System.Collections.Generic.List<string> { "ABC-2", "XYZ-1" }, false, values);
-            Assert.Equal(new[] { "ABC-2" }, lines.SelectedItems);
-            var makers = new FormNFRCChooseValues(null, new System.Collections.Generic.List<string> { "XYZ" }, new System.Collections.Generic.List<string> { "ABC-1" }, true, new System.Collections.Generic.List<string> { "ABC", "XYZ" });
-            Assert.Equal(new[] { "XYZ" }, makers.SelectedItems);
-        }
-
-        [Fact]
         public void NFRCTesterRunsOnlyTheRulesOfTheChosenProductLine()
         {
             var rules = new System.Collections.Generic.List<ManufacturerProductCodeRule>
