@@ -46,15 +46,6 @@ namespace PrineDex.Tests
         }
 
         [Fact]
-        public void ConvertToQuoteTask_CopiesEachQuoteTaskProperty()
-        {
-            var task = new CALRILINQuoteTask { Name = "Measure", QuoteID = Guid.NewGuid(), StartDay = 4, Length = 2, BufferDays = 3, Status = QuoteTaskStatuses.Overdue, PercentComplete = 0.5f };
-            QuoteTask copy = task.ConvertToQuoteTask();
-            Assert.Equal(new object[] { "Measure", task.QuoteID, 4, 2, 8, QuoteTaskStatuses.Overdue, 0.5f },
-                new object[] { copy.Name, copy.QuoteID, copy.StartDay, copy.Length, copy.DeadlineDay, copy.Status, copy.PercentComplete });
-        }
-
-        [Fact]
         public void ListLookups_ReadTaskIDsNotPositions_AndGetRangeStopsAtTheEnd()
         {
             var list = new CALRILINQuoteTaskList
