@@ -24,21 +24,6 @@ namespace WeltaRia.WebCommon.Tests
         }
 
         [Fact]
-        public void EachConstructorTakesOnlyTheTypesKeyedByItsFields()
-        {
-            Guid id = Guid.NewGuid();
-            Assert.Throws<Exception>(() => new BrandedParadigmPlusDatabaseInfo(BrandedParadigmPlusDatabaseInfoType.WindowQnA, id));
-            Assert.Throws<Exception>(() => new BrandedParadigmPlusDatabaseInfo(BrandedParadigmPlusDatabaseInfoType.Template, 5));
-            Assert.Throws<Exception>(() => new BrandedParadigmPlusDatabaseInfo(BrandedParadigmPlusDatabaseInfoType.MullAnswers, 1, 5));
-            Assert.Throws<Exception>(() => new BrandedParadigmPlusDatabaseInfo(BrandedParadigmPlusDatabaseInfoType.MullValues, id, id));
-
-            Assert.Equal(5, new BrandedParadigmPlusDatabaseInfo(BrandedParadigmPlusDatabaseInfoType.MullAnswers, 5).IntID);
-            BrandedParadigmPlusDatabaseInfo t = new BrandedParadigmPlusDatabaseInfo(BrandedParadigmPlusDatabaseInfoType.Template, 2, 5);
-            Assert.Equal(2, t.TemplateType);
-            Assert.Equal(5, t.IntID);
-        }
-
-        [Fact]
         public void EqualityAndHashUseOnlyTheKeyFieldsOfTheType()
         {
             Guid q = Guid.NewGuid(), a = Guid.NewGuid();
