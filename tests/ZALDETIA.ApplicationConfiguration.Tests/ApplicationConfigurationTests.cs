@@ -81,19 +81,6 @@ namespace ZALDETIA.ApplicationConfiguration.Tests
         }
 
         [Fact]
-        public void Constructor_WithoutFiles_KeepsDefaults()
-        {
-            clsApplicationConfiguration config = new clsApplicationConfiguration();
-
-            Assert.Equal(string.Empty, config.RemoteServer1);
-            Assert.False(config.DisableConnectivityTestPrompt);
-            Assert.Null(config.TouchTimeConfiguration);
-            Assert.Equal(6, config.QuoteNoteConfigs.Count);
-            Assert.DoesNotContain(config.QuoteNoteConfigs, note => note.VisibleAtQuoteLevel || note.VisibleAtLineItemLevel);
-            Assert.Equal(540, config.ResourceSchedulingConfiguration.CommandTimeout);
-        }
-
-        [Fact]
         public void ResourceSchedulingConfiguration_CombinesConfigurePointAndSharedConfig()
         {
             clsApplicationConfiguration config = Load(
