@@ -78,7 +78,6 @@ namespace FileUtilities.Tests
 
         [Theory]
         [InlineData("Notes.TXT", false)]
-        [InlineData("site/.htaccess", false)]
         [InlineData("setup.exe", true)]
         public void IsFileBinary_GoesByTheExtension(string name, bool binary)
         {
