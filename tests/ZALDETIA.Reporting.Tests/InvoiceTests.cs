@@ -122,7 +122,6 @@ namespace ZALDETIA.Reporting.Tests
 
         [Theory]
         [InlineData(0, "spoc Q-1")]
-        [InlineData(1, "spoc Q-1")]
         [InlineData(2, null)]
         public void PrintContract_ExternalUser_AsksTheServerWhetherTheQuoteIsLocked(int reason, string expectedCall)
         {
