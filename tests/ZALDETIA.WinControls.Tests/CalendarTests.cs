@@ -60,6 +60,7 @@ namespace ZALDETIA.WinControls.Tests
 		{
 			MyMonthCalendar cal = new MyMonthCalendar();
 			Cell cell = cal.Days[10];
+			cell.Shifts = new ShiftCollection();
 			foreach (string name in new[] { "Early", "Day", "Night" })
 			{
 				Shift shift = new Shift();
