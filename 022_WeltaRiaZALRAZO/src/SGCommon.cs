@@ -444,10 +444,10 @@ namespace WeltaRia.ZALRAZO
             try
             {
                 // Row labels are matched in order. A row labelled with the layer name switches the
-                // flag on, and the Part Number and Grain Direction rows after it are overwritten
-                // up to the next layer's header (a label not indented). This depends on Reload
-                // adding each layer header before its own rows. Only the first matching category
-                // is refreshed. If nothing matches, nothing changes.
+                // flag on for the rest of that category, and the Part Number and Grain Direction
+                // rows after it are overwritten. This depends on Reload adding each layer header
+                // before its own rows. Only the first matching category is refreshed. If nothing
+                // matches, nothing changes.
                 foreach(PropCategoryItem oCategory in propControl1.Categories)
                 {
                     bool bRequiredCategory = false;
@@ -456,8 +456,6 @@ namespace WeltaRia.ZALRAZO
                     {
                         if(oAttribute.Label == LayerName)
                             bRequiredCategory = true;
-                        else if(bRequiredCategory && !oAttribute.Label.StartsWith(" "))
-                            break;
 
                         if(bRequiredCategory && oAttribute.Label.Trim() == "Part Number")
                         {

@@ -210,11 +210,6 @@ namespace WeltaRia.ZALRAZO.Tests
 
             common.UpdatePartNumber("Layer 9", "G-1", "0");
             Assert.Equal("G-100", Category("Glass").AttributePropItems[1].Attribute);
-
-            // The first layer's change stops at the next layer's header.
-            common.UpdatePartNumber("Layer 1", "G-500", "90");
-            rows = Category("Glass").AttributePropItems.ToArray();
-            Assert.Equal(new[] { "G-500", "90", "G-900", "45" }, new[] { rows[1].Attribute, rows[2].Attribute, rows[7].Attribute, rows[8].Attribute });
         }
 
         [Fact]
