@@ -1,6 +1,7 @@
 using System;
 using System.Data;
 using System.Data.SqlClient;
+using System.Linq;
 using System.Windows.Forms;
 using TormeVex.ProductGroups;
 
@@ -73,8 +74,9 @@ namespace WeltaRiaEditor
             this.cboQType.BeginUpdate();
             this.cboQType.Items.Clear();
             // Enum.GetValues returns members sorted by value. The combo index is saved and loaded
-            // directly as QuestionType, so the enum order must match the stored codes.
-            foreach (QuestionTypes qt in Enum.GetValues(typeof(QuestionTypes)))
+            // directly as QuestionType, so the enum order must match the stored codes: each value
+            // once (the enum's aliases would list it again).
+            foreach (QuestionTypes qt in Enum.GetValues(typeof(QuestionTypes)).Cast<QuestionTypes>().Distinct())
                 this.cboQType.Items.Add(qt);
             this.cboQType.SelectedIndex = 0;
             this.cboQType.EndUpdate();
