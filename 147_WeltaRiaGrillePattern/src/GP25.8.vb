@@ -158,7 +158,7 @@ Partial Public Class GP25
                     'Then make the value visible equal to True.
             End Select
 
-            For i = 0 To oanslist.Count - 1
+            For i = 0 To oanslist.Count
                 Dim oAns As Answer = Nothing
 
                 oAns = oanslist(i)
