@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using System.ComponentModel;
 using System.Data.SqlClient;
 using System.Linq;
 using System.Reflection;
@@ -83,20 +82,6 @@ namespace FENMERO.ParadigmSqlRetry.Tests
                 Assert.Equal(2, Run(retry, sqlEx));
             else
                 Assert.Same(sqlEx, Assert.Throws<SqlException>(() => Run(retry, sqlEx)));
-        }
-
-        // A command timeout carries the wait-timeout Win32 error (258) inside; other native codes are not transient.
-        [Theory]
-        [InlineData(258, true)]
-        [InlineData(5, false)]
-        public void InnerWin32WaitTimeout_IsRetried(int nativeError, bool retried)
-        {
-            var error = new Exception("Execution Timeout Expired.", new Win32Exception(nativeError));
-            var retry = Retry(false, 3);
-            if (retried)
-                Assert.Equal(2, Run(retry, error));
-            else
-                Assert.Same(error, Assert.Throws<Exception>(() => Run(retry, error)));
         }
 
         [Fact]

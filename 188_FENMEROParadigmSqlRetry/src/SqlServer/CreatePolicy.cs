@@ -74,7 +74,8 @@ namespace FENMERO.ParadigmSqlRetry.SqlServer
             var waitAndRetryPolicy = Policy
                 .Handle<Exception>(exception => SqlServerTransientExceptionDetector.ShouldRetryOn(exception, _policyConfiguration.RetryAllExceptions))
                 .Or<TimeoutException>()
-                .OrInner<Win32Exception>(SqlServerTransientExceptionDetector.ShouldRetryOn)
+                .OrInner<Win32Exception>(exception =>
+                    SqlServerTransientExceptionDetector.ShouldRetryOn(exception, _policyConfiguration.RetryAllExceptions))
                 .WaitAndRetry(delay, onRetry);
 
 
@@ -115,7 +116,8 @@ namespace FENMERO.ParadigmSqlRetry.SqlServer
                 .Handle<Exception>(exception => 
                     SqlServerTransientExceptionDetector.ShouldRetryOn(exception, _policyConfiguration.RetryAllExceptions))
                 .Or<TimeoutException>()
-                .OrInner<Win32Exception>(SqlServerTransientExceptionDetector.ShouldRetryOn)
+                .OrInner<Win32Exception>(exception =>
+                    SqlServerTransientExceptionDetector.ShouldRetryOn(exception, _policyConfiguration.RetryAllExceptions))
                 .WaitAndRetryAsync(delay, onRetry);
 
             // Same nesting as the synchronous policy: breaker outside retry, chaos inside retry
