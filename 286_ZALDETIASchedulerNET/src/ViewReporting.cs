@@ -743,7 +743,7 @@ namespace ZALDETIA.SchedulerNET
 			try
 			{
 					
-				ActiveReportWrapper oReportWrapper = new ActiveReportWrapper(report.LayoutType, report.ScriptReferences, (report.Definition), false, report.RecordSetPattern, path);
+				ActiveReportWrapper oReportWrapper = new ActiveReportWrapper(report.LayoutType, report.ScriptReferences, (report.Definition), false, report.RecordSetPattern, path, true);
 
 				// With data access available, only the subreports the data refers to are loaded,
 				// and none are loaded if that list is empty. Without it, every report in

@@ -19,6 +19,7 @@ namespace ZALDETIA.ActiveReports
     {
         private readonly DataDynamics.ActiveReports.ActiveReport m_oReport = new DataDynamics.ActiveReports.ActiveReport();
         private readonly string m_sPath;
+        private readonly bool m_bInBackground;
 
         public ActiveReportWrapper(ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences, string XMLDefinition, string RecordSetPattern, string Path)
         {
@@ -36,6 +37,13 @@ namespace ZALDETIA.ActiveReports
         public ActiveReportWrapper(ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences, string XMLDefinition, bool DefinitionIsFile, string RecordSetPattern, string Path)
             : this(LayoutType, ScriptReferences, DefinitionIsFile ? File.ReadAllText(XMLDefinition) : XMLDefinition, RecordSetPattern, Path)
         {
+        }
+
+        /// <summary>As above, for a report made and run off the screen (the scheduler's print thread): its run's failures are thrown.</summary>
+        public ActiveReportWrapper(ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences, string XMLDefinition, bool DefinitionIsFile, string RecordSetPattern, string Path, bool InBackground)
+            : this(LayoutType, ScriptReferences, XMLDefinition, DefinitionIsFile, RecordSetPattern, Path)
+        {
+            m_bInBackground = InBackground;
         }
 
         /// <summary>A report with no layout yet; LoadLayoutFromXML gives it one.</summary>
@@ -124,7 +132,7 @@ namespace ZALDETIA.ActiveReports
         /// <summary>
         /// Runs the report, for at most TimeoutSeconds when that is above 0. A run that times out is
         /// cancelled, and one whose expression fails stops; ExpressionErrorMessage then tells why, unless
-        /// InBackground, where the failure is thrown.
+        /// InBackground (or the report was made to run in the background), where the failure is thrown.
         /// </summary>
         public void RunReport(int? TimeoutSeconds, bool InBackground)
         {
@@ -145,7 +153,7 @@ namespace ZALDETIA.ActiveReports
             oRun.Join();
             if (oFailure is XPathException || oFailure is TimeoutException)
             {
-                if (InBackground)
+                if (InBackground || m_bInBackground)
                     throw oFailure;
                 ExpressionErrorMessage = oFailure.Message;
             }
