@@ -834,7 +834,7 @@ namespace ZALDETIA.TransactionControl
         private JournalPreferences LoadPreference()
         {
             JournalPreferences oJournalPreferences = new JournalPreferences();
-            ScanPreferencesList oScanPreferences = m_oDataAccess.LoadPreferencesScanning(ScanPreferencesEnum.ScanFilterJournal);
+            ScanPreferencesList oScanPreferences = m_oDataAccess.LoadPreferencesScanning(ScanPreferencesEnum.ScanFilterJournal, m_oConfig.ApplicationPath);
             ScanPreferences oPref;
             string[] intList;
             // A malformed stored value (a bad int, date or enum) ends reading at that point.
@@ -954,7 +954,7 @@ namespace ZALDETIA.TransactionControl
             oPref.Value = Convert.ToInt32(m_oCurrentJournalPreferences.LocationFilter).ToString();
             oScanPreferences.Add(oPref);
 
-            m_oDataAccess.SavePreferencesScanning(oScanPreferences);
+            m_oDataAccess.SavePreferencesScanning(oScanPreferences, m_oConfig.ApplicationPath);
         }
 
         private void GetSerializationForListViewItem(ref XmlWriter writer, ListViewItem lvi)

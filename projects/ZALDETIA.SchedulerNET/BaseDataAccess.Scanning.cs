@@ -80,6 +80,32 @@ namespace ZALDETIA.SchedulerNET
                     "@Name", preference.Name, "@Value", preference.Value);
         }
 
+        /// <summary>
+        /// The preferences of a scan form kept in the folder Path (the application's folder), in its file
+        /// ScanPreferences&lt;form number&gt;.xml; none while the form has no file there.
+        /// </summary>
+        public virtual ScanPreferencesList LoadPreferencesScanning(ScanPreferencesEnum Form, string Path)
+        {
+            ScanPreferencesList preferences = new ScanPreferencesList { ScanPreferencesEnum = Form };
+            string file = ScanPreferencesFile(Form, Path);
+            if (System.IO.File.Exists(file))
+                using (System.IO.Stream stream = System.IO.File.OpenRead(file))
+                    preferences.AddRange((ScanPreferences[])new System.Xml.Serialization.XmlSerializer(typeof(ScanPreferences[])).Deserialize(stream));
+            return preferences;
+        }
+
+        /// <summary>Writes the form's preferences to its file in the folder Path, in place of those kept there.</summary>
+        public virtual void SavePreferencesScanning(ScanPreferencesList Preferences, string Path)
+        {
+            using (System.IO.Stream stream = System.IO.File.Create(ScanPreferencesFile(Preferences.ScanPreferencesEnum, Path)))
+                new System.Xml.Serialization.XmlSerializer(typeof(ScanPreferences[])).Serialize(stream, Preferences.ToArray());
+        }
+
+        private static string ScanPreferencesFile(ScanPreferencesEnum Form, string Path)
+        {
+            return System.IO.Path.Combine(Path, "ScanPreferences" + (int)Form + ".xml");
+        }
+
         /// <summary>The part's row of the count at the location; null when the count holds none.</summary>
         public virtual DataTable GetInventoryCountPartsByPartCodeAndLocation(int InventoryCountID, string PartCode, int LocationID)
         {

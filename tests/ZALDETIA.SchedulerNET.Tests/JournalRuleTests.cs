@@ -9,17 +9,12 @@ namespace ZALDETIA.SchedulerNET.Tests
 {
     public class JournalRuleTests
     {
-        private class NoPreferences : RecordingDataAccess
-        {
-            public override ScanPreferencesList LoadPreferencesScanning(ScanPreferencesEnum Form) { return new ScanPreferencesList(); }
-        }
-
         [Fact]
         public void TheJournalOfAllTypesLoadsAndNamesItsFilterAll()
         {
-            RecordingDataAccess data = new NoPreferences();
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
             TransactionControl.TransactionControl control = null;
-            string error = MessageBoxCloser.Run(() => control = new TransactionControl.TransactionControl(data, null, null, 42, 0, false));
+            string error = MessageBoxCloser.Run(() => control = new TransactionControl.TransactionControl(data, data.SchedulerConfiguration, null, 42, 0, false));
             using (control)
             {
                 StatusStrip status = (StatusStrip)control.Controls.Find("statStrip", true)[0];
@@ -32,11 +27,11 @@ namespace ZALDETIA.SchedulerNET.Tests
         [Fact]
         public void TheJournalListsTheNewestFirstFlagsQuantitiesThatDoNotAddUpAndSortsAColumnByValue()
         {
-            RecordingDataAccess data = new NoPreferences();
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
             data.Journal.Add(new InventoryTransaction { TransactionID = 1, DocumentType = InventoryTransactionDocType.TransferIn, ChangedDate = DateTime.Today.AddDays(-2), OnHandQuantity = 10, AvailableQuantity = 5, CommittedQuantity = 3, WIPQuantity = 2 });
             data.Journal.Add(new InventoryTransaction { TransactionID = 2, DocumentType = InventoryTransactionDocType.PO, ChangedDate = DateTime.Today.AddDays(-1), OnHandQuantity = 9, AvailableQuantity = 9, CommittedQuantity = 1 });
 
-            using (TransactionControl.TransactionControl control = new TransactionControl.TransactionControl(data, null, null, 42, 0, false))
+            using (TransactionControl.TransactionControl control = new TransactionControl.TransactionControl(data, data.SchedulerConfiguration, null, 42, 0, false))
             {
                 VirtualListView list = (VirtualListView)control.Controls.Find("listTransactions", true)[0];
                 Func<int, int, string> cell = (row, column) => list.Items[row].SubItems[column].Text;
