@@ -316,7 +316,7 @@ namespace ZALDETIA.SchedulerNET
 
 				myXmlTextWriter.WriteStartElement("Header");
 
-				ReportingHelper.GenerateShipmentInfo(myXmlTextWriter, oShip);
+				ReportingHelper.GenerateShipmentInfo(myXmlTextWriter, oShip, BaseDataAccess);
 
 				myXmlTextWriter.WriteEndElement();
 

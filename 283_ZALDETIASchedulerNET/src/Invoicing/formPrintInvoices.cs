@@ -977,7 +977,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             if (cbxClientName.Checked && cboClientName.Text.Trim().Length > 0)
             {
                 strClientName = cboClientName.Text.Trim();
-                strClientName = SQLHelper.MakeSQLStatementSafeQuotesAllowed(strClientName.Trim());
+                strClientName = SQLHelper.MakeSQLSafeWithWildcards(strClientName.Trim());
                 // The user's * becomes a SQL % wildcard. Any doubled single quote left after the
                 // helper is turned back into one.
                 strClientName = strClientName.Replace("*", "%");
