@@ -775,7 +775,7 @@ namespace ZALDETIA.SchedulerNET
 				if (report.ReportPrinterSettings.Length > 0) 
 				{
 					PrinterSettings thisPrinterSetting= new PrinterSettings();
-					thisPrinterSetting=Printers.DeserializeReportPrinterSettings(report.ReportPrinterSettings);
+					thisPrinterSetting=TormeVex.Printers.DeserializeReportPrinterSettings(report.ReportPrinterSettings);
 					thisPrinterSetting.PrinterName = printerSetting.PrinterName;
 					thisPrinterSetting.Copies = printerSetting.Copies;
 					printerSetting = thisPrinterSetting;
@@ -787,7 +787,7 @@ namespace ZALDETIA.SchedulerNET
 				if (report.ReportPageSettings.Length > 0) 
 				{
 					PageSettings thisPageSettings= new PageSettings();
-					thisPageSettings=Printers.DeserializeReportPageSettings(report.ReportPageSettings);
+					thisPageSettings=TormeVex.Printers.DeserializeReportPageSettings(report.ReportPageSettings);
 					printerSetting.DefaultPageSettings.Color=thisPageSettings.Color;
 					printerSetting.DefaultPageSettings.Landscape=thisPageSettings.Landscape;
 					printerSetting.DefaultPageSettings.PaperSize=thisPageSettings.PaperSize;
