@@ -743,7 +743,7 @@ namespace ZALDETIA.SchedulerNET
 			try
 			{
 					
-				ActiveReportWrapper oReportWrapper = new ActiveReportWrapper(report.LayoutType, report.ScriptReferences, (report.Definition), false, report.RecordSetPattern, path);
+				ActiveReportWrapper oReportWrapper = new ActiveReportWrapper(report.LayoutType, report.ScriptReferences, (report.Definition), false, report.RecordSetPattern, path, true);
 
 				// With data access available, only the subreports the data refers to are loaded,
 				// and none are loaded if that list is empty. Without it, every report in
@@ -775,7 +775,7 @@ namespace ZALDETIA.SchedulerNET
 				if (report.ReportPrinterSettings.Length > 0) 
 				{
 					PrinterSettings thisPrinterSetting= new PrinterSettings();
-					thisPrinterSetting=Printers.DeserializeReportPrinterSettings(report.ReportPrinterSettings);
+					thisPrinterSetting=TormeVex.Printers.DeserializeReportPrinterSettings(report.ReportPrinterSettings);
 					thisPrinterSetting.PrinterName = printerSetting.PrinterName;
 					thisPrinterSetting.Copies = printerSetting.Copies;
 					printerSetting = thisPrinterSetting;
@@ -787,7 +787,7 @@ namespace ZALDETIA.SchedulerNET
 				if (report.ReportPageSettings.Length > 0) 
 				{
 					PageSettings thisPageSettings= new PageSettings();
-					thisPageSettings=Printers.DeserializeReportPageSettings(report.ReportPageSettings);
+					thisPageSettings=TormeVex.Printers.DeserializeReportPageSettings(report.ReportPageSettings);
 					printerSetting.DefaultPageSettings.Color=thisPageSettings.Color;
 					printerSetting.DefaultPageSettings.Landscape=thisPageSettings.Landscape;
 					printerSetting.DefaultPageSettings.PaperSize=thisPageSettings.PaperSize;
