@@ -2287,7 +2287,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             var selectedWorkOrderGroups = new WorkOrderGroupList();
 
             // create a dictionary to hold item and assembly count lookup values
-            IDictionary<int, int> workOrderGroupAssembliesCounts = new Dictionary<int, int>();
+            IDictionary<Guid, int> workOrderGroupAssembliesCounts = new Dictionary<Guid, int>();
 
             if (lvWorkOrderGroups.SelectedItems.Count > 0)
             {
@@ -2338,7 +2338,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 {
                     shipmentId = wog.ShipmentID;
                     int assemblyCount = 0;
-                    int woGroupId = 0;
+                    Guid woGroupId = Guid.Empty;
                     woGroupId = wog.ID;
                     workOrderGroupAssembliesCounts.TryGetValue(woGroupId, out assemblyCount);
                     // Checked again against the same counts, so the skip matches the selection
@@ -2799,7 +2799,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         /// Reads only id, number and line item for each order. On any error the error dialog is
         /// shown, and the orders read so far are returned.
         /// </summary>
-        private WorkOrderList GetWorkOrdersByWorkOrderGroupID(int workOrderGroupID)
+        private WorkOrderList GetWorkOrdersByWorkOrderGroupID(Guid workOrderGroupID)
         {
             WorkOrderList workOrders = new WorkOrderList();
             SqlConnection conn = null;
@@ -2811,7 +2811,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 SqlCommand oComm = new SqlCommand("GetWorkOrdersForWorkOrderGroupByWorkOrderGroupID", conn);
                 oComm.CommandType = CommandType.StoredProcedure;
                 oComm.CommandTimeout = m_oConfig.CommandTimeOut;
-                oComm.Parameters.Add("@WorkOrderGroupID", SqlDbType.Int);
+                oComm.Parameters.Add("@WorkOrderGroupID", SqlDbType.UniqueIdentifier);
                 oComm.Parameters["@WorkOrderGroupID"].Value = workOrderGroupID;
                 oReader = oComm.ExecuteReader();
 

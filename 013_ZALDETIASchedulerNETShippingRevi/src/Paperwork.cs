@@ -86,7 +86,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
                     if (enumPaperWorkLocation == PaperWorkLocation.Top)
                     {
-                        List<int> workOrderGroupIDs = new List<int>();
+                        List<Guid> workOrderGroupIDs = new List<Guid>();
                         // Collects the group IDs of every shipment in the list, so the view holds
                         // orders for all shipments; the per-shipment loop below filters them
                         // again. The returned condition string is not used here.
@@ -333,10 +333,10 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         /// them. With no groups the trailing character removed is the opening parenthesis, giving
         /// "WorkOrderGroupID in)".
         /// </summary>
-        private static string GetWorkOrderGroupsFromShipment(ShipmentList oShipmentList, ref List<int> oWorkOrderGroupIDs)
+        private static string GetWorkOrderGroupsFromShipment(ShipmentList oShipmentList, ref List<Guid> oWorkOrderGroupIDs)
         {
             string sIDsCondition = "WorkOrderGroupID in(";
-            oWorkOrderGroupIDs = new List<int>();
+            oWorkOrderGroupIDs = new List<Guid>();
             for (int i = 0; i < oShipmentList.Count; i++)
             {
                 Shipment oShipment = oShipmentList[i];
@@ -1089,7 +1089,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             if (m_oDataAccess.SchedulerConfiguration.AllowSplitAssemblies)
             {
                 List<AssemblySequence> assemblies;
-                if (order.WorkOrderGroupID != 0)
+                if (order.WorkOrderGroupID != Guid.Empty)
                     assemblies = m_oDataAccess.GetAssemblySequencesByWorkOrderGroupID(order.WorkOrderGroupID);
                 else
                     assemblies = m_oDataAccess.GetAssemblySequencesByWorkOrderNumber(order.WorkOrderNumber);

@@ -346,7 +346,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                             {
                                 if (!m_EmptyShipment)
                                 {
-                                    List<int> workOrderGroupIDs = null;
+                                    List<Guid> workOrderGroupIDs = null;
                                     string idString = GetWorkOrderGroupsFromShipment(m_alShipments, out workOrderGroupIDs);
                                     m_oDataAccess.UpdatePackingSlipPrintedforWorkOrders(idString, "ManifestPrinted=1");
                                 }
@@ -355,7 +355,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                             {
                                 if (!m_EmptyShipment)
                                 {
-                                    List<int> workOrderGroupIDs = null;
+                                    List<Guid> workOrderGroupIDs = null;
                                     string idString = GetWorkOrderGroupsFromShipment(m_alShipments, out workOrderGroupIDs);
                                     m_oDataAccess.UpdatePackingSlipPrintedforWorkOrders(idString, "PackingSlipPrinted=1");
                                 }
@@ -391,7 +391,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         {
                             if (!m_EmptyShipment)
                             {
-                                List<int> workOrderGroupIDs = null;
+                                List<Guid> workOrderGroupIDs = null;
                                 string idString = GetWorkOrderGroupsFromShipment(m_alShipments, out workOrderGroupIDs);
                                 m_oDataAccess.UpdatePackingSlipPrintedforWorkOrders(idString, "ManifestPrinted=1");
                             }
@@ -400,7 +400,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         {
                             if (!m_EmptyShipment)
                             {
-                                List<int> workOrderGroupIDs = null;
+                                List<Guid> workOrderGroupIDs = null;
                                 string idString = GetWorkOrderGroupsFromShipment(m_alShipments, out workOrderGroupIDs);
                                 m_oDataAccess.UpdatePackingSlipPrintedforWorkOrders(idString, "PackingSlipPrinted=1");
                             }
@@ -501,14 +501,14 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             }
         }
 
-        private static string GetWorkOrderGroupsFromShipment(ShipmentList oShipmentList, out List<int> oWorkOrderGroupIDs)
+        private static string GetWorkOrderGroupsFromShipment(ShipmentList oShipmentList, out List<Guid> oWorkOrderGroupIDs)
         {
             // Builds a filter such as WorkOrderGroupID in('<id1>','<id2>'). Each ID is followed by
             // a comma, and the trim below swaps the last comma for the closing parenthesis. With
             // no groups that trim would remove the "(" instead. The out list holds the same IDs in
             // the same order.
             string idString = "WorkOrderGroupID in(";
-            oWorkOrderGroupIDs = new List<int>();
+            oWorkOrderGroupIDs = new List<Guid>();
 
             for (int idxShipment = 0; idxShipment < oShipmentList.Count; idxShipment++)
             {
@@ -554,7 +554,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             // groups.
             viewOrders.ViewItems.Clear();
 
-            List<int> orderGroups = new List<int>();
+            List<Guid> orderGroups = new List<Guid>();
             GetWorkOrderGroupsFromShipment(oShipmentList, out orderGroups);
             m_oDataAccess.GetOrdersForWorkOrderGroup(viewOrders, orderGroups, string.Empty, Type);
 

@@ -724,7 +724,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 					}
 					if (reader["WorkOrderGroupID"] != DBNull.Value)
 					{
-						AS.WorkOrderGroupID = Convert.ToInt32(reader["WorkOrderGroupID"]);
+						AS.WorkOrderGroupID = (Guid)reader["WorkOrderGroupID"];
 					}
 					if (reader["ShipmentID"] != DBNull.Value)
 					{

@@ -229,7 +229,7 @@ namespace ZALDETIA.SchedulerNET
 			// below fill the view.
 			oView.ViewItems.Clear();
 
-			List<int> oWorkOrderGroupIDs = new List<int>();
+			List<Guid> oWorkOrderGroupIDs = new List<Guid>();
 			// The returned filter string is ignored; only the ID list filled through the ref
 			// parameter is used.
 			GetWorkOrderGroupsFromShipment(oShipmentList, ref oWorkOrderGroupIDs);
@@ -507,10 +507,10 @@ namespace ZALDETIA.SchedulerNET
 		/// Fills the ID list, replacing whatever the caller passed. It also builds an IN filter
 		/// string; with no groups, the Substring call removes "(" and leaves an unbalanced filter.
 		/// </summary>
-		private static string GetWorkOrderGroupsFromShipment(ShipmentList oShipmentList, ref List<int> oWorkOrderGroupIDs)
+		private static string GetWorkOrderGroupsFromShipment(ShipmentList oShipmentList, ref List<Guid> oWorkOrderGroupIDs)
 		{
 			string sWorkOrderGroupIDs = "WorkOrderGroupID in(";
-			oWorkOrderGroupIDs = new List<int>();
+			oWorkOrderGroupIDs = new List<Guid>();
 			for (int shipNum = 0; shipNum < oShipmentList.Count; shipNum++)
 			{
 				Shipment oShip = oShipmentList[shipNum];

@@ -281,7 +281,7 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>Fills the view with the work orders of the groups, each tagged with its work order (the paperwork reads the tags'); Filter is the caller's SQL condition.</summary>
-        public virtual void GetOrdersForWorkOrderGroup(IView View, List<int> WorkOrderGroupIDs, string Filter, int Type)
+        public virtual void GetOrdersForWorkOrderGroup(IView View, List<Guid> WorkOrderGroupIDs, string Filter, int Type)
         {
             FillViewItems(View, Query("GetOrdersForWorkOrderGroup", "@WorkOrderGroupIDs", string.Join(",", WorkOrderGroupIDs), "@Filter", Filter, "@Type", Type),
                 row => new WorkOrderViewTag { WorkOrderNumber = Convert.ToString(row["WorkOrderNumber"]), WorkOrder = FillObject<WorkOrder>(row) });
@@ -292,7 +292,7 @@ namespace ZALDETIA.SchedulerNET
             return Convert.ToDouble(Scalar("GetNumberOfBackOrdersForLineItemOnShipment", "@ShipmentID", ShipmentID, "@LineItemID", LineItemID));
         }
 
-        public virtual List<AssemblySequence> GetAssemblySequencesByWorkOrderGroupID(int WorkOrderGroupID)
+        public virtual List<AssemblySequence> GetAssemblySequencesByWorkOrderGroupID(Guid WorkOrderGroupID)
         {
             return FillList<AssemblySequence>(Query("GetAssemblySequencesByWorkOrderGroupID", "@WorkOrderGroupID", WorkOrderGroupID));
         }

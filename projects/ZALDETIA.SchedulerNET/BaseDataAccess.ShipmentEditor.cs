@@ -137,10 +137,10 @@ namespace ZALDETIA.SchedulerNET
             return Date == DateTime.MinValue ? (object)null : Date;
         }
 
-        /// <summary>Saves the work order group on its shipment (ID 0: adds it, and it takes its new ID) with its work orders.</summary>
+        /// <summary>Saves the work order group on its shipment (an empty ID: adds it, and it takes its new ID) with its work orders.</summary>
         public virtual void AddSmartWOGroup(WorkOrderGroup Group, SqlConnection Connection)
         {
-            Group.ID = Convert.ToInt32(ScalarOn(Connection, "AddSmartWOGroup", "@ID", Group.ID, "@ShipmentID", Group.ShipmentID, "@LineItemID", Group.LineItemID,
+            Group.ID = (Guid)(ScalarOn(Connection, "AddSmartWOGroup", "@ID", Group.ID, "@ShipmentID", Group.ShipmentID, "@LineItemID", Group.LineItemID,
                 "@Ordering", Group.Ordering, "@DropNumber", Group.DropNumber, "@Quantity", Group.Quantity, "@QuantityLoaded", Group.QuantityLoaded,
                 "@ShippingMethod", Group.ShippingMethod, "@ShippingZone", Group.ShippingZone2, "@WorkOrderIDs", string.Join(",", Group.WorkOrders.Select(o => o.WorkOrderID))));
             foreach (WorkOrder order in Group.WorkOrders)
@@ -187,7 +187,7 @@ namespace ZALDETIA.SchedulerNET
                 "@ManifestPrinted", WorkOrder.WOManifestPrinted, "@PackingSlipPrinted", WorkOrder.WOPackingSlipPrinted);
         }
 
-        public virtual bool CheckWorkOrderGrouphasReturns(int WorkOrderGroupID, SqlConnection Connection)
+        public virtual bool CheckWorkOrderGrouphasReturns(Guid WorkOrderGroupID, SqlConnection Connection)
         {
             return Convert.ToInt32(ScalarOn(Connection, "CheckWorkOrderGroupHasReturns", "@WorkOrderGroupID", WorkOrderGroupID) ?? 0) > 0;
         }
@@ -200,10 +200,10 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>The number of each group's assemblies on its shipment, by group ID.</summary>
-        public virtual IDictionary<int, int> GetCountOfAssembliesOnShipmentForWorkOrderGroup(IEnumerable<WorkOrderGroup> Groups)
+        public virtual IDictionary<Guid, int> GetCountOfAssembliesOnShipmentForWorkOrderGroup(IEnumerable<WorkOrderGroup> Groups)
         {
             return Query("GetCountOfAssembliesOnShipmentForWorkOrderGroups", "@WorkOrderGroupIDs", string.Join(",", Groups.Select(g => g.ID))).Rows.Cast<DataRow>()
-                .ToDictionary(r => Convert.ToInt32(r["WorkOrderGroupID"]), r => Convert.ToInt32(r["AssemblyCount"]));
+                .ToDictionary(r => (Guid)r["WorkOrderGroupID"], r => Convert.ToInt32(r["AssemblyCount"]));
         }
 
         public virtual int GetParentBranchIDByQuoteID(Guid QuoteID)
@@ -222,12 +222,12 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>The group's work orders with what the shipping conformation shows of them.</summary>
-        public virtual WorkOrderList GetWorkOrdersForShippingConform(int WorkOrderGroupID)
+        public virtual WorkOrderList GetWorkOrdersForShippingConform(Guid WorkOrderGroupID)
         {
             return WorkOrderRows(Query("GetWorkOrdersForShippingConform", "@WorkOrderGroupID", WorkOrderGroupID));
         }
 
-        public virtual WorkOrderList GetWorkOrdersForWorkOrderGroup(int WorkOrderGroupID)
+        public virtual WorkOrderList GetWorkOrdersForWorkOrderGroup(Guid WorkOrderGroupID)
         {
             return WorkOrderRows(Query("GetWorkOrdersForWorkOrderGroup", "@WorkOrderGroupID", WorkOrderGroupID));
         }
@@ -246,13 +246,13 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>Marks the group's work orders of the line item on the shipment loaded (or not), the first Quantity of them.</summary>
-        public virtual void UpdateWOLoadStatus(int WorkOrderGroupID, Guid LineItemID, ref bool IsLoaded, int ShipmentNumber, int Quantity)
+        public virtual void UpdateWOLoadStatus(Guid WorkOrderGroupID, Guid LineItemID, ref bool IsLoaded, int ShipmentNumber, int Quantity)
         {
             IsLoaded = Convert.ToBoolean(Scalar("UpdateWorkOrderGroupLoadStatus", "@WorkOrderGroupID", WorkOrderGroupID, "@LineItemID", LineItemID, "@IsLoaded", IsLoaded,
                 "@ShipmentNumber", ShipmentNumber, "@Quantity", Quantity) ?? IsLoaded);
         }
 
-        public virtual void UpdateWODropNumber(int WorkOrderGroupID, int DropNumber)
+        public virtual void UpdateWODropNumber(Guid WorkOrderGroupID, int DropNumber)
         {
             Execute("UpdateWODropNumber", "@WorkOrderGroupID", WorkOrderGroupID, "@DropNumber", DropNumber);
         }
@@ -263,7 +263,7 @@ namespace ZALDETIA.SchedulerNET
                 "@Weight", WorkOrder.Weight, "@TotalWeight", WorkOrder.TotalWeight);
         }
 
-        public virtual void UpdatePackagingWorkOrders(int WorkOrderGroupID, int PackagingID)
+        public virtual void UpdatePackagingWorkOrders(Guid WorkOrderGroupID, int PackagingID)
         {
             Execute("UpdatePackagingWorkOrderGroup", "@WorkOrderGroupID", WorkOrderGroupID, "@PackagingID", PackagingID);
         }

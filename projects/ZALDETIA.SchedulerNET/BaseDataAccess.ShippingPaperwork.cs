@@ -31,7 +31,7 @@ namespace ZALDETIA.SchedulerNET
             return GetCalnovioConn();
         }
 
-        public virtual string GetContainerCodeForLineItem(int WorkOrderGroupID, SqlConnection Connection)
+        public virtual string GetContainerCodeForLineItem(Guid WorkOrderGroupID, SqlConnection Connection)
         {
             return Convert.ToString(Procedure(Connection, "GetContainerCodeForLineItem", "@WorkOrderGroupID", WorkOrderGroupID).ExecuteScalar());
         }
@@ -68,7 +68,7 @@ namespace ZALDETIA.SchedulerNET
                 "@LineItemIDs", string.Join(",", Orders.Where(o => !o.SplitFlag).Select(o => o.ItemID))), WorkOrderTag);
         }
 
-        /// <summary>Marks the work order groups that the condition selects (as "WorkOrderGroupID in('1','2')") printed; Printed names the
+        /// <summary>Marks the work order groups that the condition selects (as "WorkOrderGroupID in('<id1>','<id2>')") printed; Printed names the
         /// flag ("ManifestPrinted=1" or "PackingSlipPrinted=1").</summary>
         public virtual void UpdatePackingSlipPrintedforWorkOrders(string WorkOrderGroups, string Printed)
         {

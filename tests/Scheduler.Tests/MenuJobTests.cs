@@ -68,7 +68,7 @@ namespace ZALDETIA.SchedulerNET.Tests
             shipments.Rows.Add(8, 12, "North route", new DateTime(2026, 3, 2), "Flatbed", 40);
             m_oData.Procedures["GetShipmentsByIDs"] = shipments;
             DataTable groups = ScreenData.Table("ID", "WorkOrderGroupNumber", "DropNumber", "Quantity");
-            groups.Rows.Add(4, "5001", 1, 2);
+            groups.Rows.Add("6f0c2a8e-3b1d-4e57-9a2c-1d4b7e9f0a31", "5001", 1, 2);
             m_oData.Procedures["GetWorkOrderGroupsForShipment"] = groups;
 
             Form form = null;

@@ -53,15 +53,16 @@ namespace ZALDETIA.SchedulerNET.Tests
         [Fact]
         public void TheShippingReportsOfAShortLoadedShipmentIncludeTheExceptionReportAndItsPackingSlipWritesTheGroupsLineItemOnceUnderTheGroupsNumberAndQuantity()
         {
-            m_oData.GroupOrders.Rows.Add("5001 1of2", 4, "Harbor Homes", 1, "<header />");
-            m_oData.GroupOrders.Rows.Add("5001 2of2", 4, "Harbor Homes", 1, "<header />");
+            Guid groupID = new Guid("6f0c2a8e-3b1d-4e57-9a2c-1d4b7e9f0a31");
+            m_oData.GroupOrders.Rows.Add("5001 1of2", groupID.ToString(), "Harbor Homes", 1, "<header />");
+            m_oData.GroupOrders.Rows.Add("5001 2of2", groupID.ToString(), "Harbor Homes", 1, "<header />");
             m_oData.ScheduleReports.Add(new SchedulerActiveReport { Name = "Packing Slip", ReportType = SchedulerActiveReportTypes.PackingSlip,
                 Definition = "<Report><Section Type=\"Detail\"><TextBox DataField=\"WorkOrderNumber\" /></Section></Report>", RecordSetPattern = "/PackingSlips/PackingSlip/Customers/Customer/WorkOrders/WorkOrder" });
             Form selection = null;
             MessageBoxCloser.Answer(() => selection = (Form)m_oWindow.OpenScreen("Shipping/Shipping Reports"), dialog =>
             {
                 CheckedListBox shipments = Find<CheckedListBox>(dialog, "clbShipments");
-                ((Shipment)shipments.Items[0]).WorkOrderGroups.Add(new WorkOrderGroup { ID = 4, WorkOrderGroupNumber = "5001", Quantity = 2, QuantityLoaded = 1 });
+                ((Shipment)shipments.Items[0]).WorkOrderGroups.Add(new WorkOrderGroup { ID = groupID, WorkOrderGroupNumber = "5001", Quantity = 2, QuantityLoaded = 1 });
                 shipments.SetItemChecked(0, true);
                 return DialogResult.OK;
             });
@@ -84,7 +85,7 @@ namespace ZALDETIA.SchedulerNET.Tests
             });
             selection.Dispose();
 
-            Assert.Equal(new[] { "orders of groups 4" }, m_oData.Writes);
+            Assert.Equal(new[] { "orders of groups " + groupID }, m_oData.Writes);
             Assert.Single(data.Split(new[] { "<WorkOrder>" }, StringSplitOptions.None).Skip(1));
             Assert.Contains("<WorkOrderNumber>5001</WorkOrderNumber>", data);
             Assert.Contains("<ShipQuantity>2</ShipQuantity>", data);

@@ -1,3 +1,4 @@
+using System;
 using TormeVex.Scheduling;
 using Xunit;
 
@@ -10,10 +11,10 @@ namespace ZALDETIA.SchedulerNET.Tests
             Shipment shipment = new Shipment();
             shipment.ID = 12;
             shipment.ShipmentNumber = 4;
-            WorkOrderGroup first = new WorkOrderGroup { ID = 1, Quantity = 3 };
+            WorkOrderGroup first = new WorkOrderGroup { ID = Guid.NewGuid(), Quantity = 3 };
             first.WorkOrders.Add(new WorkOrder { WindowCount = 4, TotalWeight = 120.5 });
             first.WorkOrders.Add(new WorkOrder { WindowCount = 2, TotalWeight = 80 });
-            WorkOrderGroup second = new WorkOrderGroup { ID = 2, Quantity = 5 };
+            WorkOrderGroup second = new WorkOrderGroup { ID = Guid.NewGuid(), Quantity = 5 };
             second.WorkOrders.Add(new WorkOrder { WindowCount = 6, TotalWeight = 50 });
             shipment.WorkOrderGroups.Add(first);
             shipment.WorkOrderGroups.Add(second);

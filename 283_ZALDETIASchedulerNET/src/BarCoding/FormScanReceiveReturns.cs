@@ -106,14 +106,14 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                                         {
                                             // The image is fetched only when the work order has
                                             // none.
-                                            if (!m_oWorkOrder.LineItemImage)
+                                            if (string.IsNullOrEmpty(m_oWorkOrder.LineItemImage))
                                             {
-                                                m_oWorkOrder.LineItemImage = !string.IsNullOrEmpty(
+                                                m_oWorkOrder.LineItemImage =
                                                     m_oBDA.GetImageForWorkOrder(m_oWorkOrder.LineItemID,
                                                                                 m_oBDA.SchedulerConfiguration.
                                                                                     ResolutionWidth,
                                                                                 m_oBDA.SchedulerConfiguration.
-                                                                                    ResolutionHeight));
+                                                                                    ResolutionHeight);
                                             }
 
                                             // With no linked record, m_oReturnData stays null and

@@ -753,7 +753,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                 scanStatusControl1.UpdateScanStatusPanelColor(Color.White);
                 workOrderDetails1.HideShowDetails(true);//show edit controls for admin
                 workOrderDetails1.SetDetails(oWorkOrderInfoList);
-                UpdateImage(m_oDA.GetImageForWorkOrder(oWorkOrder.LineItemID, m_oDA.ResolutionWidth, m_oDA.ResolutionHeight));
+                UpdateImage(oWorkOrder.LineItemImage);
 
                 SavePreferences();
             }
@@ -1276,7 +1276,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                                                     workOrderDetails1.Visible = true;
                                                     this.ctlAssemblyDetails.Visible = false;
 
-                                                    UpdateImage(m_oDA.GetImageForWorkOrder(oWorkOrder.LineItemID, m_oDA.ResolutionWidth, m_oDA.ResolutionHeight));
+                                                    UpdateImage(oWorkOrder.LineItemImage);
                                                 }
                                             }
                                         }

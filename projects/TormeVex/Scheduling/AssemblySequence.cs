@@ -27,7 +27,7 @@ namespace TormeVex.Scheduling
         public int AssemblyID { get; set; }
         public int ParentAssemblyID { get; set; }
         public AssemblyStatus Status { get; set; }
-        public int WorkOrderGroupID { get; set; }
+        public Guid WorkOrderGroupID { get; set; }
         public int CurrentShipmentID { get; set; }
         public string CurrentShipmentNumber { get; set; } = string.Empty;
         public string CurrentShipmentName { get; set; } = string.Empty;

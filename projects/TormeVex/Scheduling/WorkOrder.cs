@@ -28,7 +28,7 @@ namespace TormeVex.Scheduling
         public string WorkOrderID { get; set; } = string.Empty;
         public string WorkOrderNumber { get; set; } = string.Empty;
         public int WorkOrderIndex { get; set; }
-        public int WorkOrderGroupID { get; set; }
+        public Guid WorkOrderGroupID { get; set; }
         public Guid QuoteID { get; set; }
         public string QuoteNumber { get; set; } = string.Empty;
         public QuoteStatus QuoteStatus { get; set; }
@@ -77,7 +77,7 @@ namespace TormeVex.Scheduling
         public int ProcurementLeadtime { get; set; }
         public bool SplitFlag { get; set; }
         public bool IsReturn { get; set; }
-        public bool LineItemImage { get; set; }
+        public string LineItemImage { get; set; } = string.Empty;
         public bool LineItemMasterImage { get; set; }
         #endregion
 

@@ -13,7 +13,7 @@ namespace TormeVex.Scheduling
             WorkOrders = new WorkOrderList();
         }
 
-        public int ID { get; set; }
+        public Guid ID { get; set; }
         public Guid ClientID { get; set; }
         public string Comment { get; set; } = string.Empty;
         public string ContainerCode { get; set; } = string.Empty;

@@ -60,7 +60,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                 txtReason.Text = Unit.Reason;
                 txtComment.Text = Unit.Comment;
             }
-            string image = Order.LineItemImage ? m_oDataAccess.GetImageForWorkOrder(Order.LineItemID, m_oDataAccess.SchedulerConfiguration.ResolutionWidth, m_oDataAccess.SchedulerConfiguration.ResolutionHeight) : null;
+            string image = Order.LineItemImage;
             if (!string.IsNullOrEmpty(image))
                 pctImage.Image = new Bitmap(new MemoryStream(Convert.FromBase64String(image)));
         }
