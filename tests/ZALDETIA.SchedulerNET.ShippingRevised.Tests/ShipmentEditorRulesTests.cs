@@ -92,8 +92,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
         public void TheWindowCountColumnSortsByNumberWhenTheReturnColumnIsLeftOut()
         {
             Shipment shipment = new Shipment();
-            shipment.WorkOrderGroups.Add(new WorkOrderGroup { ID = 1, WorkOrderGroupNumber = "5001", TotalWindowCount = 10 });
-            shipment.WorkOrderGroups.Add(new WorkOrderGroup { ID = 2, WorkOrderGroupNumber = "5002", TotalWindowCount = 9 });
+            shipment.WorkOrderGroups.Add(new WorkOrderGroup { ID = Guid.NewGuid(), WorkOrderGroupNumber = "5001", TotalWindowCount = 10 });
+            shipment.WorkOrderGroups.Add(new WorkOrderGroup { ID = Guid.NewGuid(), WorkOrderGroupNumber = "5002", TotalWindowCount = 9 });
             clsApplicationObject application = new clsApplicationObject { User = new clsUser { UserName = "planner" } };
             using (FormAddEditShipment form = new FormAddEditShipment(application, new EditorData(), Configuration(), shipment, true))
             {
@@ -113,7 +113,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
         public void ANewPackagingTypeReweighsTheOrdersAndTheLoadPastTheTrailersCapacityIsFlagged()
         {
             Shipment shipment = new Shipment { TrailerCapacity = 100 };
-            WorkOrderGroup group = new WorkOrderGroup { ID = 1, WorkOrderGroupNumber = "5001", Quantity = 3 };
+            WorkOrderGroup group = new WorkOrderGroup { ID = Guid.NewGuid(), WorkOrderGroupNumber = "5001", Quantity = 3 };
             group.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "5001", TotalWeight = 50, PackagingWeight = 5, Quantity = 2 });
             group.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "5002", TotalWeight = 45, Quantity = 1 });
             shipment.WorkOrderGroups.Add(group);
@@ -144,7 +144,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
         public void AWindowGroupIsLoadedInStepsOneWorkOrderOfTheEnteredQuantityAtATime()
         {
             Shipment shipment = new Shipment();
-            WorkOrderGroup group = new WorkOrderGroup { ID = 1, WorkOrderGroupNumber = "5001", Quantity = 4, ConfiguratorTypes = ConfiguratorTypes.Window };
+            WorkOrderGroup group = new WorkOrderGroup { ID = Guid.NewGuid(), WorkOrderGroupNumber = "5001", Quantity = 4, ConfiguratorTypes = ConfiguratorTypes.Window };
             group.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "A", WorkOrderQty = 2 });
             group.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "B", WorkOrderQty = 2 });
             shipment.WorkOrderGroups.Add(group);
