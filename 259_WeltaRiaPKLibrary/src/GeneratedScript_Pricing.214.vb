@@ -251,8 +251,8 @@ Private Sub GeneratePriceMods_PB8_S152(ByVal iWindowCount As Int32, ByVal iMullC
       End If
       ' Glass sub-unit s pairs with lGlassInfos(w)(s), so each window's glass info array needs at
       ' least as many entries as the unit's glass sub-units.
-      For s = 0 To oCurrentUnit.lSubUnits(SubUnitTypes.eGlass).Count - 1
-        oCurGlass = oCurrentUnit.lSubUnits(SubUnitTypes.eGlass)(s)
+      For s = 0 To oCurrentUnit.lSubUnits(SubUnitTypes.Glass).Count - 1
+        oCurGlass = oCurrentUnit.lSubUnits(SubUnitTypes.Glass)(s)
         currentGlassSeries = lGlassInfos(w)(s)
 
         ' Glazing bead is charged when the bead is "Included" and visible and the pane is vinyl
@@ -296,7 +296,7 @@ Private Sub GeneratePriceMods_PB8_S152(ByVal iWindowCount As Int32, ByVal iMullC
           dPrice = CustomValue("ReturnGlazingBeadPrice", New CustomPricingValueParam(oCurGlass, m_iPriceBookID))
           dPriceBeforeMargin = dPrice
           oCurGlass.SetPriceModValue("Glazing Bead", dPrice)
-          AddPricingHistory("Glazing Bead", dPrice, w, s, SubUnitTypes.eGlass, -1, "=", 86703, dPriceBeforeMargin, False)
+          AddPricingHistory("Glazing Bead", dPrice, w, s, SubUnitTypes.Glass, -1, "=", 86703, dPriceBeforeMargin, False)
         End If
       Next
 
@@ -348,15 +348,15 @@ Private Sub GeneratePriceMods_PB8_S152(ByVal iWindowCount As Int32, ByVal iMullC
         oCurrentUnit.SetPriceModValue("Extended Jambliner", dPrice)
         AddPricingHistory("Extended Jambliner", dPrice, w, -1, -1, -1, "=", 86705, dPriceBeforeMargin, False)
       End If
-      For s = 0 To oCurrentUnit.lSubUnits(SubUnitTypes.eGlass).Count - 1
-        oCurGlass = oCurrentUnit.lSubUnits(SubUnitTypes.eGlass)(s)
+      For s = 0 To oCurrentUnit.lSubUnits(SubUnitTypes.Glass).Count - 1
+        oCurGlass = oCurrentUnit.lSubUnits(SubUnitTypes.Glass)(s)
         currentGlassSeries = lGlassInfos(w)(s)
         bCondition = True
         If bCondition Then
           dPrice = CustomValue("TestingOnlyDana", New CustomPricingValueParam(oCurGlass, m_iPriceBookID))
           dPriceBeforeMargin = dPrice
           oCurGlass.SetPriceModValue("Testing Only - Dana", dPrice)
-          AddPricingHistory("Testing Only - Dana", dPrice, w, s, SubUnitTypes.eGlass, -1, "=", 86706, dPriceBeforeMargin, False)
+          AddPricingHistory("Testing Only - Dana", dPrice, w, s, SubUnitTypes.Glass, -1, "=", 86706, dPriceBeforeMargin, False)
         End If
       Next
 
