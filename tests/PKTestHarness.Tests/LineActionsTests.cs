@@ -164,7 +164,9 @@ namespace PKTestHarness.Tests
         {
             List<string> said = Click("actionsBomGenerateToolStripMenuItem");
             Assert.StartsWith("Generate BOM: ", said[0]);
-            Assert.StartsWith("<MultiLevelBOM><LineItem ID=\"" + Lines()[0].LineItems[0].ID + "\"", said[1]);
+            // PK testing (132) reads a BOM of several lines, as the harness shows a test case's, under the root's LineItemBOMs.
+            Assert.True(ZALDETIA.PKTesting.BomHelpers.IsMultiLevelBom(TormeVex.Zip.ZipData(said[1])));
+            Assert.StartsWith("<MultiLevelBillOfMaterials><LineItemBOMs><LineItemBOM Value=\"" + Lines()[0].LineItems[0].ID + "\"", said[1]);
         }
 
         [Fact]

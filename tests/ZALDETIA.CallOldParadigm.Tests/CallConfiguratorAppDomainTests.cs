@@ -50,7 +50,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
                 Guid unit = parameters.LineItemMaster.LineItems[0].LineItemID;
                 // The line crosses as its serialization, the configurator fills each item's BOMXML on it and the caller reads it back.
-                Assert.Equal("<MultiLevelBOM><LineItem ID=\"" + unit + "\"><LineItemBOM Value=\"" + unit + "\" Multi=\"True\"><CommonBOMS /><Windows><Window><BOMS /></Window></Windows></LineItemBOM></LineItem></MultiLevelBOM>", callConfigurator.GenerateBOM(parameters.LineItemMaster));
+                Assert.Equal("<MultiLevelBillOfMaterials><LineItemBOMs><LineItemBOM Value=\"" + unit + "\" Multi=\"True\"><CommonBOMS /><Windows><Window><BOMS /></Window></Windows></LineItemBOM></LineItemBOMs></MultiLevelBillOfMaterials>", callConfigurator.GenerateBOM(parameters.LineItemMaster));
             }
             finally
             {

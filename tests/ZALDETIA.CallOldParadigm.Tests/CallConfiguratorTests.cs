@@ -205,7 +205,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 Guid unit = parameters.LineItemMaster.LineItems[0].LineItemID;
 
                 // The saved line is read back on the brand's classes and each item keeps its unit's bill of materials.
-                Assert.Equal("<MultiLevelBOM><LineItem ID=\"" + unit + "\"><LineItemBOM Value=\"" + unit + "\" Multi=\"True\"><CommonBOMS /><Windows><Window><BOMS /></Window></Windows></LineItemBOM></LineItem></MultiLevelBOM>", callConfigurator.GenerateBOM(parameters.LineItemMaster));
+                Assert.Equal("<MultiLevelBillOfMaterials><LineItemBOMs><LineItemBOM Value=\"" + unit + "\" Multi=\"True\"><CommonBOMS /><Windows><Window><BOMS /></Window></Windows></LineItemBOM></LineItemBOMs></MultiLevelBillOfMaterials>", callConfigurator.GenerateBOM(parameters.LineItemMaster));
             }
             finally
             {
@@ -230,7 +230,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
 
                 // The local store finds no such version (an empty one, as the server gives it), so the caller's own version makes the BOM.
                 parameters.LineItemMaster.ConfiguratorVersion = Guid.NewGuid();
-                Assert.Equal("<MultiLevelBOM><LineItem ID=\"" + unit + "\"><LineItemBOM Value=\"" + unit + "\" Multi=\"True\"><CommonBOMS /><Windows><Window><BOMS /></Window></Windows></LineItemBOM></LineItem></MultiLevelBOM>", callConfigurator.GenerateBOM(parameters.LineItemMaster));
+                Assert.Equal("<MultiLevelBillOfMaterials><LineItemBOMs><LineItemBOM Value=\"" + unit + "\" Multi=\"True\"><CommonBOMS /><Windows><Window><BOMS /></Window></Windows></LineItemBOM></LineItemBOMs></MultiLevelBillOfMaterials>", callConfigurator.GenerateBOM(parameters.LineItemMaster));
             }
             finally
             {

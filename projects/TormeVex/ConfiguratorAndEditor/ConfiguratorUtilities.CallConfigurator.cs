@@ -28,17 +28,20 @@ namespace TormeVex.ConfiguratorAndEditor
                 .Any(change => (string)change.Attribute("ErrorLevel") == ((int)level).ToString());
         }
 
-        /// <summary>The BOMs the configurator wrote into the master's line items, each under its line's ID, at every level.</summary>
+        /// <summary>
+        /// The BOMs the configurator wrote into the master's line items, at every level, in the form the readers of a BOM
+        /// of several lines take (132's PK testing, 261, 117): MultiLevelBillOfMaterials/LineItemBOMs, each line item's LineItemBOM.
+        /// </summary>
         public static string GetMultiLevelBomXml(clsLineItemMaster lineItemMaster)
         {
-            XElement root = new XElement("MultiLevelBOM");
+            XElement lineItemBoms = new XElement("LineItemBOMs");
             foreach (clsLineItem item in lineItemMaster.GetAllLineItems())
             {
                 if (string.IsNullOrEmpty(item.BOMXML))
                     continue;
-                root.Add(new XElement("LineItem", new XAttribute("ID", item.LineItemID), XElement.Parse(item.BOMXML)));
+                lineItemBoms.Add(XElement.Parse(item.BOMXML));
             }
-            return root.ToString(SaveOptions.DisableFormatting);
+            return new XElement("MultiLevelBillOfMaterials", lineItemBoms).ToString(SaveOptions.DisableFormatting);
         }
     }
 }
