@@ -56,12 +56,6 @@ namespace WeltaRia.DECGraphic.Steps.Questions
         {
             return _children;
         }
-
-        /// <summary>Asks the host to redraw the unit with the question's answer.</summary>
-        public void RaiseUpdateDrawing()
-        {
-            UpdateDrawing?.Invoke(this, EventArgs.Empty);
-        }
     }
 
     /// <summary>A question answered by a list of answer tiles.</summary>
