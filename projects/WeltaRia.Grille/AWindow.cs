@@ -264,11 +264,6 @@ namespace WeltaRia
             return MulledWindows(RightMulls, m => m.RightWindows);
         }
 
-        public WindowList GetWindowsMulledToTop()
-        {
-            return MulledWindows(TopMulls, m => m.TopWindows);
-        }
-
         public WindowList GetWindowsMulledToBottom()
         {
             return MulledWindows(BottomMulls, m => m.BottomWindows);
