@@ -41,7 +41,7 @@ namespace ZALDETIA.AutoloaderLib
     public enum DataProviderType { OleDb, SQLite, SQLCE, SQLServer }
 
     /// <summary>How a run of the Autoloader from BaseCamp was canceled.</summary>
-    public enum AutoloaderBaseCampCancelType { None, UserCancel, AutoCancel }
+    public enum AutoloaderBaseCampCancelType { None, AutoCancel }
 
     /// <summary>Outcome of a PK binary patch in a BaseCamp run (performance data).</summary>
     public enum AutoloaderBaseCampBinaryPatchResult { NotIncluded, Succeeded, Failed }
