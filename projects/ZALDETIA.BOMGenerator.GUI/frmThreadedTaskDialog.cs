@@ -42,9 +42,6 @@ namespace ZALDETIA.BOMGenerator.GUI
 
         public TaskDialogDetail DetailLevel { get; set; }
 
-        /// <summary>The text shown last.</summary>
-        public string StatusText { get { return lblStatus.Text; } }
-
         public void UpdateStatus(int minimum, int maximum, int value, string text, StatusLevel level)
         {
             if ((int)level > (int)DetailLevel)
