@@ -44,11 +44,6 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             }
         }
 
-        public AddEditShipmentControl ShipmentControl
-        {
-            get { return addEditShipmentControl1; }
-        }
-
         private void btnSave_Click(object sender, EventArgs e)
         {
             if (!addEditShipmentControl1.SaveInputs())
