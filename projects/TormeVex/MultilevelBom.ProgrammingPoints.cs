@@ -7,7 +7,7 @@ namespace TormeVex
     {
         /// <summary>
         /// The multi-level bills of a BOM's line items (LineItemBOMs/LineItemBOM, else each LineItemBOM
-        /// in it, such as those GetMultiLevelBomXml puts under its LineItem elements) whose Multi is set:
+        /// in it, such as a single line's own LineItemBOM) whose Multi is set:
         /// the common bills two levels under CommonBOMS and each window's bills under Windows/*/BOMS,
         /// one wrapper per line item.
         /// </summary>
