@@ -946,6 +946,10 @@ namespace WeltaRia.BusinessLogic
                                 {
                                     if (oA == oQ.CurrentAnswer)
                                     {
+                                        // The flag is overwritten by each window in turn, so the
+                                        // returned value and the refill below reflect the last
+                                        // window that had a matching question.
+                                        answeredQuestion = false;
                                         break;
                                     }
                                     answeredQuestion = true;

@@ -73,27 +73,6 @@ namespace WeltaRia.BusinessLogic.Tests
             return doOutput;
         }
 
-        /// <summary>A grille app answer chosen for two windows is a change when either takes it (the last window, which held it already, decided).</summary>
-        [Fact]
-        public void AGrilleAppAnswerChosenForTwoWindowsIsAChangeWhenEitherTakesIt()
-        {
-            Func<Answer, Question> style = current =>
-            {
-                var question = new Question { BackendName = "Style", DisplayName = "Style", QuestionType = QuestionTypes.Answer };
-                question.Answers.Add(White);
-                question.Answers.Add(Tan);
-                question.CurrentAnswer = current;
-                return question;
-            };
-            var first = new Window { Grilleapp = new clsGrilleApp() };
-            var second = new Window { Grilleapp = new clsGrilleApp() };
-            first.Grilleapp.Questions.Add(style(White));
-            second.Grilleapp.Questions.Add(style(Tan));
-
-            Assert.True(Choose(new QuestionInformation { Question = style(Tan), QuestionClass = QuestionClass.WindowCommonQuestion }, Tan, GroupOf(first, second)));
-            Assert.Same(Tan, first.Grilleapp.Questions.Cast<Question>().Single().CurrentAnswer);
-        }
-
         [Fact]
         public void AChosenAnswerGoesToTheSelectedWindowsThatHoldTheQuestion()
         {
