@@ -63,7 +63,6 @@ namespace MultiSite {
         private string m_sServerIP = "localhost";
         private string m_sClientID = "";
         private String m_sFENMEROConnectionString = "";
-        private string m_sBindTo = "";
 
         #region Constructors
         public RemotingClient() {
@@ -209,8 +208,6 @@ namespace MultiSite {
                                 m_sClientID = sValue; break;
                             case "wtsconnectionstring":
                                 m_sFENMEROConnectionString = sValue; break;
-                            case "bindto":
-                                m_sBindTo = sValue; break;
                             default:
                                 continue;
                         }
@@ -229,11 +226,7 @@ namespace MultiSite {
 
 
                 try {
-                    System.Collections.IDictionary props = new System.Collections.Hashtable();
-                    props["port"] = m_iPort;
-                    if (m_sBindTo.Length > 0)
-                        props["bindTo"] = m_sBindTo;
-                    m_oChannel = new TcpChannel(props, null, null);
+                    m_oChannel = new TcpChannel(m_iPort);
                     if (ChannelServices.GetChannel(m_oChannel.ChannelName) == null)
                         ChannelServices.RegisterChannel(m_oChannel, false);
                 } catch (Exception exc) {

@@ -46,7 +46,6 @@ namespace MultiSite {
 
         private string m_sAppPath = "";
         private String m_sFENMEROConnectionString = "";
-        private string m_sBindTo = "";
 
         #region Constructors
         public RemotingServer() {
@@ -101,8 +100,6 @@ namespace MultiSite {
                                 m_iPort = Convert.ToInt32(sValue); break;
                             case "wtsconnectionstring":
                                 m_sFENMEROConnectionString = sValue; break;
-                            case "bindto":
-                                m_sBindTo = sValue; break;
                             default:
                                 continue;
                         }
@@ -120,8 +117,6 @@ namespace MultiSite {
 
             System.Collections.IDictionary props = new Hashtable();
             props["port"] = m_iPort;
-            if (m_sBindTo.Length > 0)
-                props["bindTo"] = m_sBindTo;
 
             try {
                 ChannelServices.RegisterChannel(new TcpChannel(props, null, provider2), false);

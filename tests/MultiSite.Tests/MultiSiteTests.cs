@@ -30,13 +30,13 @@ namespace MultiSite.Tests
         {
             var port = SoapService.FreePort();
             var server = new RemotingServer(Install("server", "RemotingServer.config",
-                "<config><a port=\"" + port + "\"/><a bindto=\"127.0.0.1\"/></config>"));
+                "<config><a port=\"" + port + "\"/></config>"));
             var atServer = new List<CommArgs>();
             var gotAtServer = new AutoResetEvent(false);
             server.OnMessageReceived += e => { lock (atServer) atServer.Add(e); gotAtServer.Set(); };
 
             var client = new RemotingClient(Install("client", "RemotingClient.config",
-                "<config><a server=\"127.0.0.1\"/><a serverport=\"" + port + "\"/><a clientid=\"site1\"/><a bindto=\"127.0.0.1\"/></config>"));
+                "<config><a server=\"127.0.0.1\"/><a serverport=\"" + port + "\"/><a clientid=\"site1\"/></config>"));
             var atClient = new List<CommArgs>();
             var gotAtClient = new AutoResetEvent(false);
             client.OnMessageReceived += e => { lock (atClient) atClient.Add(e); gotAtClient.Set(); };
@@ -76,7 +76,7 @@ namespace MultiSite.Tests
         {
             var port = SoapService.FreePort();
             var install = Install("client", "RemotingClient.config",
-                "<config><a server=\"127.0.0.1\"/><a serverport=\"" + port + "\"/><a clientid=\"site1\"/><a bindto=\"127.0.0.1\"/></config>");
+                "<config><a server=\"127.0.0.1\"/><a serverport=\"" + port + "\"/><a clientid=\"site1\"/></config>");
             var client = new RemotingClient(install);
 
             Assert.False(client.SendMessageToServer(CommArgs.MessageTypeEnum.PlainText, "hello", ""));
@@ -140,7 +140,7 @@ namespace MultiSite.Tests
             var sql = new TcpListener(IPAddress.Loopback, 0);
             sql.Start();
             var site = Install("client", "RemotingClient.config",
-                "<config><a server=\"127.0.0.1\"/><a serverport=\"" + SoapService.FreePort() + "\"/><a bindto=\"127.0.0.1\"/>" +
+                "<config><a server=\"127.0.0.1\"/><a serverport=\"" + SoapService.FreePort() + "\"/>" +
                 "<a wtsconnectionstring=\"Data Source=127.0.0.1," + ((IPEndPoint)sql.LocalEndpoint).Port + ";Connect Timeout=2;User ID=u;Password=p\"/></config>");
             var queue = new SyncThreadQueue(Install("sync", "setup.config",
                 "<setup><MultiSiteServers><Server type=\"client\" installpath=\"" + site + "\"/></MultiSiteServers>" +
