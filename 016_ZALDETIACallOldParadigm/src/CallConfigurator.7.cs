@@ -141,7 +141,7 @@ namespace ZALDETIA.CallOldParadigm
             IConfig.CurrentBrandID = iBrandID;
             IConfig.DebugMode = DebugMode;
             IConfig.PKVersionNumber = GetPKVersionNumber(versioninfo);
-            IConfig.LocalDataAccessType = (LocalDataAccessTypes)versioninfo.LocalDataAccessType;
+            IConfig.LocalDataAccessType = (LocalDataAccessTypes)oCS.LocalDataAccessType;
 
             //Attribute current screen required flag
             IConfig.ScreensRequired = bScreensRequired;

@@ -606,7 +606,7 @@ namespace ZALDETIA.CallOldParadigm
             IConfig.PKVersionNumber = GetPKVersionNumber(versioninfo);
 
             //10215: PKL Translation project
-            IConfig.LocalDataAccessType = (WeltaRia.LocalDataAccessTypes)versioninfo.LocalDataAccessType;
+            IConfig.LocalDataAccessType = (WeltaRia.LocalDataAccessTypes)this.oCS.LocalDataAccessType;
 
             IConfig.ScreensRequired = this.bScreensRequired;
 
