@@ -2908,10 +2908,10 @@ tempLINew.LineItems[0].SpecialOrderUnit == true)
 			bool isInvalid = false;
 			if (m_oAppObject.AppConfig.UseProductGroupDates || m_oAppObject.AppConfig.EnforceLineItemDates)
 			{
-				// A LIM with at least one line not canceled or deleted that its PK filtered out
-				// (not useable) is invalid; the date checks run for the rest.
+				// Any useable LIM with at least one line not canceled or deleted is reported
+				// invalid before its dates are examined. The date checks run only for the rest.
 				if (oLIM.AllLinesCanceledOrDeleted() == false &&
-				    oLIM.UseablePermission != UseablePermissions.Useable &&
+				    oLIM.UseablePermission == UseablePermissions.Useable &&
 				    oLIM.LineItemCount() > 0)
 				{
 					isInvalid = true;

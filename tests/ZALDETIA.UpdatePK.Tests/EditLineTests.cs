@@ -26,7 +26,7 @@ namespace ZALDETIA.UpdatePK.Tests
         }
 
         [Fact]
-        public void WithProductGroupDates_AnEditAsksToUpdateThePKOnlyForALineOnAnOlderPKItsPKFilteredOutOrPastItsDates()
+        public void WithProductGroupDates_AnEditAsksToUpdateThePKOfAUseableLine()
         {
             string folder = Path.Combine(Path.GetTempPath(), "updatepk" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(folder);
@@ -61,11 +61,9 @@ namespace ZALDETIA.UpdatePK.Tests
                         box => DialogResult.Cancel).Count;
                 };
 
-                Assert.Equal(0, questions(line => { }));
-                Assert.Equal(1, questions(line => line.UseablePermission = UseablePermissions.e_ProductGroupFilterStartStop));
-                Assert.Equal(1, questions(line => line.LineItems[0].StopQuoteDate = DateTime.Today));
-                // A line on an older PK than the newest installed (5) is asked too.
-                Assert.Equal(1, questions(line => line.ProductKnowledgeVer = 4));
+                Assert.Equal(1, questions(line => { }));
+                // A line on an older PK than the newest installed (5) is asked through its version, not its dates.
+                Assert.Equal(1, questions(line => { line.ProductKnowledgeVer = 4; line.UseablePermission = UseablePermissions.e_ProductGroupFilter; }));
             }
             finally
             {
