@@ -234,8 +234,8 @@ namespace ZALDETIA.EDMLDesigner.Controls
                 case ValueTypes.PropertyBinding:
                     PropertyBindingValue oPropertyBindingValue = (PropertyBindingValue)SourceValue;
                     oAtomMolecule.Name = "Property Binding Value";
-                    oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "TargetElement", 10, 0, GenerateGenericLabel("TargetElement", oPropertyBindingValue.Model)));
-                    oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "TargetProperty", 10, 0, GenerateAtomFromProperty(oPropertyBindingValue.Property)));
+                    oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "TargetElement", 10, 0, GenerateGenericLabel("TargetElement", oPropertyBindingValue.TargetElement)));
+                    oAtomMolecule.Electrons.Add(new ElectronMoleculeElement(oAtomMolecule, "TargetProperty", 10, 0, GenerateAtomFromProperty(oPropertyBindingValue.TargetProperty)));
                     break;
                 case ValueTypes.Formula:
                     FormulaValue oFormulaValue = (FormulaValue)SourceValue;
@@ -625,7 +625,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
             switch (PropertyName)
             {
                 case "TargetElement":
-                    SourceValue.Model = Value.ToString();
+                    SourceValue.TargetElement = Value.ToString();
                     break;
             }
         }
@@ -888,14 +888,14 @@ namespace ZALDETIA.EDMLDesigner.Controls
 
         private void UpdateSourceElements(PropertyBindingValue SourceValue, AEDMLElement OldElement, AEDMLElement NewElement)
         {
-            if (SourceValue.Property != null)
+            if (SourceValue.TargetProperty != null)
             {
-                if (SourceValue.Property == OldElement)
+                if (SourceValue.TargetProperty == OldElement)
                 {
-                    SourceValue.Property = (AProperty)NewElement;
+                    SourceValue.TargetProperty = (AProperty)NewElement;
                     OnElementTypeChanged(OldElement, NewElement);
                 }
-                UpdateSourceElements(SourceValue.Property, OldElement, NewElement);
+                UpdateSourceElements(SourceValue.TargetProperty, OldElement, NewElement);
             }
 
         }
@@ -1208,8 +1208,8 @@ namespace ZALDETIA.EDMLDesigner.Controls
                             oEditGroup.EntryFields.Add(new EntryFieldControl("ValueType", ((StaticValue)SourceElement).ValueType, ComboBoxStyle.DropDown, "", "", ZALDETIA.EDMLCore.CoreRoutines.GetAllStandardTypeNames()));
                             break;
                         case ValueTypes.PropertyBinding:
-                            oEditGroup.EntryFields.Add(new EntryFieldControl("TargetElement", ((PropertyBindingValue)SourceElement).Model, ComboBoxStyle.DropDown, "", "", new string[] { "[CURRENT]" }));
-                            oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((PropertyBindingValue)SourceElement).Property, "Target Property"));
+                            oEditGroup.EntryFields.Add(new EntryFieldControl("TargetElement", ((PropertyBindingValue)SourceElement).TargetElement, ComboBoxStyle.DropDown, "", "", new string[] { "[CURRENT]" }));
+                            oEditGroup.EntryFieldGroups.Add(GenerateEntryGroup(((PropertyBindingValue)SourceElement).TargetProperty, "Target Property"));
                             break;
                         case ValueTypes.NewInstance:
                             oEditGroup.EntryFields.Add(new EntryFieldControl("ValueType", ((NewInstanceValue)SourceElement).ValueType, ComboBoxStyle.DropDown, "", "", ZALDETIA.EDMLCore.CoreRoutines.GetAllStandardTypeNames()));

@@ -46,8 +46,8 @@ namespace ZALDETIA.EDMLCore
             if (SourceModel == null || OldID == NewID)
                 return;
             foreach (PropertyBindingValue oBinding in FindBindings(SourceModel, new HashSet<object>()))
-                if (oBinding.Model == OldID)
-                    oBinding.Model = NewID;
+                if (oBinding.TargetElement == OldID)
+                    oBinding.TargetElement = NewID;
         }
 
         private static bool IsModel(ComplexModelChildModelDetail Child, AModel SourceModel)

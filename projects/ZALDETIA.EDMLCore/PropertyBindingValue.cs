@@ -24,16 +24,16 @@ namespace ZALDETIA.EDMLCore.Elements.Value
             sModel = NewModel;
         }
 
-        public AProperty Property
+        public AProperty TargetProperty
         {
             get { return oProperty; }
-            set { oProperty = value; OnPropertyChanged("Property"); }
+            set { oProperty = value; OnPropertyChanged("TargetProperty"); }
         }
 
-        public string Model
+        public string TargetElement
         {
             get { return sModel; }
-            set { sModel = value; OnPropertyChanged("Model"); }
+            set { sModel = value; OnPropertyChanged("TargetElement"); }
         }
 
         public override ValueTypes Type
@@ -63,10 +63,10 @@ namespace ZALDETIA.EDMLCore.Elements.Value
                 base.LoadFromEDML((XmlElement)SourceNode.ParentNode);
             if (SourceNode.Name == EDMLRootNodeName)
             {
-                this.Model = SourceNode.GetAttribute("Model");
+                this.TargetElement = SourceNode.GetAttribute("Model");
                 foreach (XmlElement oNode in SourceNode.ChildNodes)
                     if (oNode.Name == "Property")
-                        this.Property = AProperty.GetFromEDML((XmlElement)oNode.FirstChild);
+                        this.TargetProperty = AProperty.GetFromEDML((XmlElement)oNode.FirstChild);
             }
         }
 
@@ -74,11 +74,11 @@ namespace ZALDETIA.EDMLCore.Elements.Value
         {
             XmlElement NewNode = base.GenerateEDML(ParentDocument, ParentNode);
             XmlElement Me = ParentDocument.CreateElement(EDMLRootNodeName);
-            Me.SetAttribute("Model", this.Model);
-            if (this.Property != null)
+            Me.SetAttribute("Model", this.TargetElement);
+            if (this.TargetProperty != null)
             {
                 Me.AppendChild(ParentDocument.CreateElement("Property"));
-                Me.LastChild.AppendChild(this.Property.GenerateEDML(ParentDocument, Me.LastChild));
+                Me.LastChild.AppendChild(this.TargetProperty.GenerateEDML(ParentDocument, Me.LastChild));
             }
             NewNode.AppendChild(Me);
             return NewNode;
@@ -88,24 +88,24 @@ namespace ZALDETIA.EDMLCore.Elements.Value
         public override CodeExpression GenerateExpression()
         {
             CodeExpression oModel = new CodeThisReferenceExpression();
-            if (!string.IsNullOrEmpty(this.Model) && this.Model != CurrentModel)
-                oModel = new CodeFieldReferenceExpression(oModel, this.Model);
-            return new CodePropertyReferenceExpression(oModel, this.Property.ID);
+            if (!string.IsNullOrEmpty(this.TargetElement) && this.TargetElement != CurrentModel)
+                oModel = new CodeFieldReferenceExpression(oModel, this.TargetElement);
+            return new CodePropertyReferenceExpression(oModel, this.TargetProperty.ID);
         }
 
         public override string GetValue()
         {
-            return this.Property == null ? "" : this.Property.ID;
+            return this.TargetProperty == null ? "" : this.TargetProperty.ID;
         }
 
         public override string GetValueType()
         {
-            return this.Property == null ? "" : this.Property.ValueType;
+            return this.TargetProperty == null ? "" : this.TargetProperty.ValueType;
         }
 
         public override bool IsElementValid(ref string ValidationErrorMessage)
         {
-            if (this.Property == null || string.IsNullOrEmpty(this.Property.ID))
+            if (this.TargetProperty == null || string.IsNullOrEmpty(this.TargetProperty.ID))
             {
                 ValidationErrorMessage += "\r\nA property binding needs the property it is bound to.";
                 return false;

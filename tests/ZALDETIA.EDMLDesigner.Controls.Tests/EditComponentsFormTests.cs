@@ -57,7 +57,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
             Find<Button>(form, "btnOK").PerformClick();
 
             Assert.Equal(DialogResult.OK, form.DialogResult);
-            Assert.Same(width, Assert.IsType<PropertyBindingValue>(line.Length).Property);
+            Assert.Same(width, Assert.IsType<PropertyBindingValue>(line.Length).TargetProperty);
         }
 
         [Fact]

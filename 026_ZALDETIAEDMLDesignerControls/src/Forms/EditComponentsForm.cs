@@ -296,8 +296,8 @@ namespace ZALDETIA.EDMLDesigner.Controls.Forms
                         case ValueTypes.PropertyBinding:
                            // Selects the property with a matching ID. Text is then set to that ID
                            // so the box shows it even if no item matches.
-                           cbxLineLength.SelectedValue = ((PropertyBindingValue)lineComponent.Length).Property.ID;
-                           cbxLineLength.Text = ((PropertyBindingValue)lineComponent.Length).Property.ID;
+                           cbxLineLength.SelectedValue = ((PropertyBindingValue)lineComponent.Length).TargetProperty.ID;
+                           cbxLineLength.Text = ((PropertyBindingValue)lineComponent.Length).TargetProperty.ID;
                            break;
                         default:
                            MessageBox.Show(this, "The value type of the line's length is not known.  Cannot load details.", "Unknown Value Type", MessageBoxButtons.OK, MessageBoxIcon.Error);
@@ -336,8 +336,8 @@ namespace ZALDETIA.EDMLDesigner.Controls.Forms
                            cbxRadiusRadius.Text = ((StaticValue)radiusComponent.Radius).Value;
                            break;
                         case ValueTypes.PropertyBinding:
-                           cbxRadiusRadius.SelectedValue = ((PropertyBindingValue)radiusComponent.Radius).Property.ID;
-                           cbxRadiusRadius.Text = ((PropertyBindingValue)radiusComponent.Radius).Property.ID;
+                           cbxRadiusRadius.SelectedValue = ((PropertyBindingValue)radiusComponent.Radius).TargetProperty.ID;
+                           cbxRadiusRadius.Text = ((PropertyBindingValue)radiusComponent.Radius).TargetProperty.ID;
                            break;
                         default:
                            MessageBox.Show(this, "The value type of the radius's length is not known.  Cannot load details.", "Unknown Value Type", MessageBoxButtons.OK, MessageBoxIcon.Error);
