@@ -49,6 +49,13 @@ namespace ZALDETIA.EDMLCore
             return SourceModels.Count > 0;
         }
 
+        /// <summary>Loads every complex model of the editor's library, their child models taken from SimpleModels, over the editor's connection.</summary>
+        public static bool LoadComplexModelsFromDB(ICollection<ComplexModel> SourceModels, IEnumerable<SimpleModel> SimpleModels, IEditorDataAccess DataAccess)
+        {
+            using (System.Data.SqlClient.SqlConnection oConnection = new System.Data.SqlClient.SqlConnection(DataAccess.PPConnectionString))
+                return LoadComplexModelsFromDB(SourceModels, oConnection, SimpleModels);
+        }
+
         /// <summary>The model's SimpleModel node read from its definition, its backend ID and name set, as the connection's loader does.</summary>
         private static bool LoadSimpleModel(SimpleModel SourceModel, EDMLCoreModelDetails Details)
         {

@@ -405,11 +405,8 @@ namespace WeltaRiaEditor.PKScriptGenerator
             try
             {
                 GenericScene scene = new GenericScene();
-                using (var connection = new System.Data.SqlClient.SqlConnection(_dataAccess.PPConnectionString))
-                {
-                    CoreRoutines.LoadSimpleModelsFromDB(scene.Models, connection);
-                    CoreRoutines.LoadComplexModelsFromDB(scene.ComplexModels, connection, scene.Models);
-                }
+                CoreRoutines.LoadSimpleModelsFromDB(scene.Models, _dataAccess);
+                CoreRoutines.LoadComplexModelsFromDB(scene.ComplexModels, scene.Models, _dataAccess);
 
                 CodeCompileUnit ccu = scene.GenerateCompileUnit(scriptGenParams);
                 // The scene, compile unit and text are nulled and followed by GC.Collect to free
