@@ -568,7 +568,7 @@ namespace WeltaRiaEditor
                     if (ValidateBeforeSave())
                     {
                         SaveDimensionAnswer();
-                        LoadDimensionAnswers(currentAnswer.AnswerID);
+                        ReloadDimensionAnswers();
                     }
                     else
                     {
@@ -708,7 +708,7 @@ namespace WeltaRiaEditor
             if (ValidateBeforeSave())
             {
                 SaveDimensionAnswer();
-                LoadDimensionAnswers(currentAnswer.AnswerID);
+                ReloadDimensionAnswers();
             }
             else
                 MessageBox.Show(this, Strings.CannotSaveInvalidData, this.Text, MessageBoxButtons.OK);
