@@ -84,16 +84,17 @@ namespace WeltaRiaEditor
         SumOfItems,
         SumOfItemsOrMsrp,
         MiscItem,
+        // 271's script generator: the wrapping-level (common) mods, the standard (per) mull and the continuous mull.
+        // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
+        Slab = PerSlab,
         Glass = PerGlass,
         IntermediateRail = PerIntermediateRail,
         IntermediateStile = PerIntermediateStile,
-        // 271's script generator: the wrapping-level (common) mods, the standard (per) mull and the continuous mull.
         Common = PerWrapping,
         StandardMull = PerMull,
         Mull = PerContinuousMull,
         Rail = PerRail,
         Sash = PerSash,
-        Slab = PerSlab,
         Stile = PerStile,
         Unit = PerUnit,
         UnitToUnitMull = PerUnitToUnitMull,
@@ -348,6 +349,7 @@ namespace WeltaRiaEditor
     public enum QuestionConditionTypes {
         NotSpecified,
         MultiChoiceAnswer,
+        Combo = MultiChoiceAnswer, // here, Mono prints the first commit's names (see below)
         FreeText,
         FreeNumeric,
         AnswerQuestion,
@@ -364,29 +366,29 @@ namespace WeltaRiaEditor
         NonRestConfigurationOption,
         // The condition control's save reads a question row's tag number (1 list, 2 free text,
         // 3 free numeric) under these names and keeps a free answer in AnswerValue.
-        AnsweredType = FreeText,
+        // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
         NotAnsweredType = FreeNumeric,
         Answer = MultiChoiceAnswer,
         AnswerName = MultiChoiceAnswer,
-        Combo = MultiChoiceAnswer,
-        Decimal = FreeNumeric,
         FloatValue = FreeNumeric,
-        FreeNumericAnswer = FreeNumeric,
+        Decimal = FreeNumeric,
         FreeTextAnswer = FreeText,
-        FromList = MultiChoiceAnswer,
+        FreeNumericAnswer = FreeNumeric,
         MultipleChoice = MultiChoiceAnswer,
+        FromList = MultiChoiceAnswer,
         NumericalComparison = FreeNumeric,
+        FreeFormText = FreeText,
         Quantity = FreeNumeric,
         StringValue = FreeText,
         Text = FreeText,
         Value = FreeNumeric,
         SingleSelect = MultiChoiceAnswer,
         Sliding = FreeNumeric,
-        FreeForm = FreeText,
+        AnsweredType = FreeText,
         None = NotSpecified,
         Question = NotSpecified,
+        FreeForm = FreeText,
         Numeric = FreeNumeric,
-        FreeFormText = FreeText,
         EqualToAnswerType = MultiChoiceAnswer,
     }
     
@@ -409,13 +411,14 @@ namespace WeltaRiaEditor
         WindowGroupDimension,
         WindowsetLayout,
         // 278, 271, 239: members of another version
-        MULT_SPEC_TYPE_GENERAL = MullType,
-        MULT_SPEC_OPTIONS_GENERAL = MullOption,
-        MULT_SPEC_VALUE_GENERAL = MullValue,
-        MULT_SPEC_CUSTOM_VALUE_GENERAL = MullCustomValue,
-        MULT_SPEC_MIRROR = MullMirror,
         // 239's grille general: the grille type question's fields (its pattern's are GrillePattern)
+        // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
+        MULT_SPEC_CUSTOM_VALUE_GENERAL = MullCustomValue,
+        MULT_SPEC_OPTIONS_GENERAL = MullOption,
         GrilleType = GrilleApp,
+        MULT_SPEC_TYPE_GENERAL = MullType,
+        MULT_SPEC_MIRROR = MullMirror,
+        MULT_SPEC_VALUE_GENERAL = MullValue,
     }
     
     /// <summary>
@@ -426,6 +429,7 @@ namespace WeltaRiaEditor
         MultiChoiceNumeric,
         FreeNumeric,
         FreeText,
+        FreeFormText = FreeText, // here, Mono prints the first commit's names (see below)
         MultiChoiceText,
         FreePricedChoice,
         MultiChoice,
@@ -445,11 +449,11 @@ namespace WeltaRiaEditor
         KeyCode,
         Binary,
         Combo,
-        Text = FreeText,
-        List = MultiChoiceText,
-        FreeFormNumeric = FreeNumeric,
-        FreeFormText = FreeText,
+        // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
         MultiChoiceAnswer = MultiChoiceNumeric,
+        FreeFormNumeric = FreeNumeric,
+        List = MultiChoiceText,
+        Text = FreeText,
     }
     
     public enum QuickCodeTypes {
@@ -655,24 +659,25 @@ namespace WeltaRiaEditor
         // The condition control's field tree names its nodes' columns otherwise than its assign
         // reads them: a unit's template, a window set's template (the assign's flag for the window
         // set), a question or a dimension (the assign reads its question from the node).
+        // Its rows are written under other names than its save reads them: a question (the free
+        // text and the multiple choice rows), a dimension, a unit's or a window set's template.
+        // The condition control names its custom function column three ways: the field tree's node
+        // and the row it makes (CustomFunction), the assign (Custom) and the save (CustomFunctionConditions).
+        // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
         UnitTemplate = Template,
         WindowSet = TemplateProductType,
         WindowQATarget = SimpleRuleQuestion,
+        DrawingParam = DrawingParameter,
         WindowDATarget = SimpleRuleQuestion,
-        // Its rows are written under other names than its save reads them: a question (the free
-        // text and the multiple choice rows), a dimension, a unit's or a window set's template.
         Window = SimpleRuleSourceQuestion,
         WindowFieldQuestion = SimpleRuleSourceQuestion,
         DimensionType = Dimension,
         WindowTemplateType = SeriesTemplate,
         WindowSetTemplateType = SeriesTemplateForWindowSet,
-        // The condition control names its custom function column three ways: the field tree's node
-        // and the row it makes (CustomFunction), the assign (Custom) and the save (CustomFunctionConditions).
         CustomFunction = Custom,
         CustomFunctionConditions = Custom,
         ParametricParameter = ParametricParameterValue,
         Question = SimpleRuleQuestion,
-        DrawingParam = DrawingParameter,
     }
     
     public enum RuleLookupQuestionSource {
@@ -700,11 +705,12 @@ namespace WeltaRiaEditor
         VariantRangeLookup,
         // 278, 271, 239: members of another version
         Direct,
-        None = NotSet,
         // The lookup types the tables are stored under (1 dimension, 2 attribute, as 274's and 239's queries read them)
+        // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
+        NoDimRules = NonDimensional,
         Dimensional = Dimension,
         NonDimensional = Attribute,
-        NoDimRules = NonDimensional,
+        None = NotSet,
     }
     
     public enum RuleLookupUseTypes {
@@ -848,43 +854,44 @@ namespace WeltaRiaEditor
         SetPropertyForAnswer,
         DiscardAnswer,
         SetValueWithTransform_100,
+        // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
+        SetValue = Set,
         GoToElseIf = Or,
-        AddToValue = PlusEquals,
         DivideValue = DivideEquals,
-        Lock = QALock,
+        AddToValue = PlusEquals,
         MultiplyValue = TimesEquals,
         PrefixValue = QABOMPreface,
+        ConcatenateToBeginning = ConcatenateB2A,
         ReplaceValue = QABOMNewValue,
         SetAsDefault = SetDefaultAnswer,
-        ShowAndLock = QAShowAndLock,
-        ShowAndUnlock = QAShowAndUnlock,
+        CustomAction = QAExecuteCutomCode,
+        EnableAnswerChoice = QAUnlock,
         SubtractFromValue = MinusEquals,
         SuffixValue = QABOMAppend,
         Unlock = QAUnlock,
-        SetValue = Set,
-        ConcatenateToEnd = ConcatenateA2B,
-        ConcatenateToBeginning = ConcatenateB2A,
-        SetAnswer = Set,
+        ShowDisableAnswerChoice = QAShowAndLock,
+        HideAnswerChoice = QAHide,
+        DisableAnswerChoice = QALock,
         AppendAnswer = QANFRCAppendLookup,
         NotApplicable = QALock,
         AnswerValues = QABOMSet,
-        CustomAction = QAExecuteCutomCode,
-        ShowAnswerChoice = QAShow,
-        HideAnswerChoice = QAHide,
-        EnableAnswerChoice = QAUnlock,
-        DisableAnswerChoice = QALock,
-        ShowEnableAnswerChoice = QAShowAndUnlock,
-        ShowDisableAnswerChoice = QAShowAndLock,
-        CallCustomFunction = QAExecuteCutomCode,
+        ShowAndLock = QAShowAndLock,
+        Lock = QALock,
+        ShowAndUnlock = QAShowAndUnlock,
         QCSetQuestionAnswer = QAMakeDefaultQuestion,
+        ConcatenateToEnd = ConcatenateA2B,
+        ShowEnableAnswerChoice = QAShowAndUnlock,
         SetCatalogListPriceMod = Set,
+        CallCustomFunction = QAExecuteCutomCode,
+        SetAnswer = Set,
         SumCatalogListPriceMods = PlusEquals,
-        MinusCatalogListPriceMods = MinusEquals,
         MultiplyCatalogListPriceMods = TimesEquals,
+        MinusCatalogListPriceMods = MinusEquals,
+        RunCustomActionFunction = RunCustAction,
         DivideCatalogListPriceMods = DivideEquals,
         SumQuantity = PlusQuantity,
         MultiplyQuantity = TimesQuantity,
-        RunCustomActionFunction = RunCustAction,
+        ShowAnswerChoice = QAShow,
     }
     
     /// <summary>
@@ -1020,34 +1027,35 @@ namespace WeltaRiaEditor
         TargetAssemblyPart,
         TargetBaseUnitPart,
         WindowGroupProperty,
-        WindowQuestionValue = WindowQuestion,
+        // The other version's names of the window, wrapping, layout, grille app and grille pattern
+        // questions (the condition control's free text rows, the script generator, the descriptions,
+        // the lookup tables' import and export, the data access).
+        // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
         WindowWrappingQuestionValue = WrappingQuestion,
         GrilleAppQuestionValue = GrilleAppQuestion,
+        WindowDimensionValue = WindowDimension,
         GrillePatternQuestionValue = GrillePatternQuestion,
         LayoutQuestionValue = LayoutQuestion,
         MullQuestionValue = MullQuestion,
         NFRCFieldValue = NFRCField,
-        WindowDimensionValue = WindowDimension,
-        WindowGroupDimensionValue = WindowGroupDimension,
         WindowSetDimensionValue = WindowSetDimension,
-        UnitDimension = WindowDimension,
+        WindowGroupDimensionValue = WindowGroupDimension,
+        GrilleApplication = GrilleApp,
+        GrilleAppQA = GrilleAppQuestion,
         UnitQuestion = WindowQuestion,
         WrapQuestion = WrappingQuestion,
         GALineItemQuestion = GrilleAppQuestion,
         DimensionAttribute = WindowDimension,
-        // The other version's names of the window, wrapping, layout, grille app and grille pattern
-        // questions (the condition control's free text rows, the script generator, the descriptions,
-        // the lookup tables' import and export, the data access).
+        WindowDimensionQuestion = WindowDimension,
         Window = WindowQuestion,
         Wrapping = WrappingQuestion,
-        Layout = LayoutQuestion,
         GrilleQuestion = GrilleAppQuestion,
         GrilleQuestionDefaultGrillePattern = GrillePatternQuestion,
         WindowQA = WindowQuestion,
+        UnitDimension = WindowDimension,
         WrappingQA = WrappingQuestion,
-        GrilleAppQA = GrilleAppQuestion,
         GrillePatternQA = GrillePatternQuestion,
-        WindowDimensionQuestion = WindowDimension,
+        Layout = LayoutQuestion,
         WindowSetDimensionQuestion = WindowSetDimension,
         GroupDimensionQuestion = WindowGroupDimension,
         WindowSetLayoutQuestion = LayoutQuestion,
@@ -1056,7 +1064,7 @@ namespace WeltaRiaEditor
         TargetBOMAssembly = TargetAssembly,
         TargetBOMPart = TargetPart,
         TargetBOMBaseUnit = TargetBaseUnit,
-        GrilleApplication = GrilleApp,
+        WindowQuestionValue = WindowQuestion,
     }
     
     /// <summary>
@@ -1356,14 +1364,15 @@ namespace WeltaRiaEditor
         SpecifyUnit,
         UpdatePricingRollUp,
         WarnIfOptionMissing,
-        WindowDrawing = DetailDrawing,
-        WindowDrawingParametric = SwitchDrawingParametric,
-        WindowDrawingParameters = SetDrawingParameterValue,
-        GlassImageLocation = EntryDoorGlassImageLocation,
+        // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
         WindowQuestionSetting = WindowQASetting,
-        Wrap = WrappingQAFilter,
-        DetailDrawingDrawingRuleAction = DetailDrawing,
+        WindowDrawing = DetailDrawing,
         DetailDrawings = DetailDrawing,
+        GlassImageLocation = EntryDoorGlassImageLocation,
+        DetailDrawingDrawingRuleAction = DetailDrawing,
+        Wrap = WrappingQAFilter,
+        WindowDrawingParameters = SetDrawingParameterValue,
+        WindowDrawingParametric = SwitchDrawingParametric,
     }
     
     /// <summary>
@@ -1433,11 +1442,12 @@ namespace WeltaRiaEditor
         WindowWidth,
         Wrapping_Height,
         Wrapping_Width,
-        DesignCallWidth = CallWidth,
+        // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
+        NumberOfRectangleLites = RectangleLites,
         NumberOfGothicLites = GothicLites,
+        DesignCallWidth = CallWidth,
         NumberOfLites = TotalLites,
         NumberOfRadiusLites = RadiusLites,
-        NumberOfRectangleLites = RectangleLites,
         NumberOfSpiderLites = SpiderLites,
         NumberOfSpokeLites = SpokeLites,
         Undefined = NotSet,
@@ -1567,13 +1577,14 @@ namespace WeltaRiaEditor
         GrilleDefinition,
         GrilleIntercept,
         MullProduct,
-        BaseUnit = BaseProductType,
+        // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
         PriceConfiguration = ProductConfiguration,
+        WindowType = Shape,
         SeriesCode = Series,
+        BaseUnit = BaseProductType,
+        SeriesFamilyAnswer = SeriesFamily,
         SubunitType = SubUnitType,
         NoTemplate = NotSpecified,
-        WindowType = Shape,
-        SeriesFamilyAnswer = SeriesFamily,
     }
     
     /// <summary>
