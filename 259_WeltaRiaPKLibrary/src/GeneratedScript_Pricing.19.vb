@@ -445,7 +445,7 @@ Partial Public Class GeneratedScript_Pricing
                 pmcInstance.SetPriceModValue("Base Price", lBasePriceDNE)
                 ' The entry is tied to this unit through winctr, so the history lines up with the
                 ' price mod set just above.
-                AddPricingHistory("Base Price", lBasePriceDNE, winctr, -1, CType(-1, SubUnitTypes), -1, "=", 85747, lBasePriceCentral, False)
+                AddPricingHistory("Base Price", lBasePriceDNE, winctr, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 85747, lBasePriceCentral, False)
             End If
 
         Next

@@ -195,9 +195,9 @@ Public MustInherit Class NonCS_Pricing
     ''' <summary>What the rules set, in the order they ran.</summary>
     Public ReadOnly Property PricingHistory As New List(Of PricingHistoryEntry)
 
-    ''' <summary>Records that a rule set a modifier (see PricingHistoryEntry); strPreCat, which one rule passes, is named by nothing and not read.</summary>
-    Protected Sub AddPricingHistory(ByVal ModName As String, ByVal Value As Single, Optional ByVal WindowIndex As Integer = -1, Optional ByVal SubUnitIndex As Integer = -1, Optional ByVal SubUnitType As SubUnitTypes = SubUnitTypes.NotSpecified, Optional ByVal MullIndex As Integer = -1, Optional ByVal Operation As String = "=", Optional ByVal RuleID As Integer = 0, Optional ByVal BaseValue As Single = 0, Optional ByVal blnNoFormat As Boolean = False, Optional ByVal strPreCat As String = "")
-        PricingHistory.Add(New PricingHistoryEntry With {.ModName = ModName, .Value = Value, .WindowIndex = WindowIndex, .SubUnitIndex = SubUnitIndex, .SubUnitType = SubUnitType, .MullIndex = MullIndex, .Operation = Operation, .RuleID = RuleID, .BaseValue = BaseValue, .NoFormat = blnNoFormat})
+    ''' <summary>Records that a rule set a modifier (see PricingHistoryEntry); the rules pass the indexes as Single, and strPreCat, which one rule passes, is named by nothing and not read.</summary>
+    Protected Sub AddPricingHistory(ByVal ModName As String, ByVal Value As Single, Optional ByVal WindowIndex As Single = -1, Optional ByVal SubUnitIndex As Single = -1, Optional ByVal SubUnitType As SubUnitTypes = SubUnitTypes.NotSpecified, Optional ByVal MullIndex As Single = -1, Optional ByVal Operation As String = "=", Optional ByVal RuleID As Integer = 0, Optional ByVal BaseValue As Single = 0, Optional ByVal blnNoFormat As Boolean = False, Optional ByVal strPreCat As String = "")
+        PricingHistory.Add(New PricingHistoryEntry With {.ModName = ModName, .Value = Value, .WindowIndex = CInt(WindowIndex), .SubUnitIndex = CInt(SubUnitIndex), .SubUnitType = SubUnitType, .MullIndex = CInt(MullIndex), .Operation = Operation, .RuleID = RuleID, .BaseValue = BaseValue, .NoFormat = blnNoFormat})
     End Sub
 
     ''' <summary>True when the question exists and is shown.</summary>
