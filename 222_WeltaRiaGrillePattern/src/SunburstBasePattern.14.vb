@@ -39,7 +39,7 @@ Partial Public MustInherit Class SunburstBasePattern
         Dim otherGrilleBar As WeltaRia.GrilleBar
         Dim oGrilleBar As WeltaRia.GrilleBar
         Dim oGrilleBar2 As WeltaRia.GrilleBar
-        Dim oStep As WeltaRia.Grille.Step
+        Dim oStep As WeltaRia.Step
         Dim SpringlineVertOffset As Single
         Dim paneOfGlassData As WeltaRia.AWindow
         Dim JoineryiPart As BasePatternLibrary.JoineryInfo

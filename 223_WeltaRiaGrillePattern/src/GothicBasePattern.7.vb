@@ -525,7 +525,7 @@ done2:              'now get middle horizontal part of stepper....find existing 
         Dim oDoor As WeltaRia.Window, fDOFrameThicknessRight As Single, fDOFrameThicknessLeft As Single, vBarStartX As Single
         Dim oCurGlass As Glass, oLeftGlass As Glass = Nothing, oRightGlass1 As Glass = Nothing, iCount1 As Integer, iCount2 As Integer, iCount3 As Integer, bNotAddCalc As Boolean
         Dim oCurWindow As WeltaRia.Window, dDOStartY As Double(), fDOStartY As Single, oVGrilleBars As New WeltaRia.GrilleBarList, iCount0 As Integer
-        Dim fBarStartY As Single, oFrontStep As WeltaRia.Grille.Step = Nothing
+        Dim fBarStartY As Single, oFrontStep As WeltaRia.Step = Nothing
         Dim fIntX As Single, fIntY As Single, oNextWindow As WeltaRia.AWindow
 
         Dim nWindowCount2 As Integer

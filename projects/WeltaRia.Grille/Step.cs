@@ -1,4 +1,4 @@
-namespace WeltaRia.Grille
+namespace WeltaRia
 {
     /// <summary>One wizard step: a pane (glass) of a window.</summary>
     public class Step
