@@ -13,7 +13,7 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
 #Region "Question Filters - Panel Style"
     Public Function QuestionFilters_PanelStyle(ByVal SourceWindow As AWindow) As Boolean
 
-        Dim SourceCommon As AVSACommon = Nothing
+        Dim SourceCommon As Common = Nothing
         Dim ParadigmPerformance As ParadigmPerformance = Nothing
 
         ' performance counter
@@ -67,7 +67,7 @@ Partial Public Class WindowQuestionFiltering_PanelStyle
 
 #Region "Dimension Filters - Panel Style"
     Public Sub DimensionFilters_PanelStyle(ByVal SourceWindow As Window)
-        Dim SourceCommon As AVSACommon = Nothing
+        Dim SourceCommon As Common = Nothing
         Dim ParadigmPerformance As ParadigmPerformance = Nothing
 
         ' performance counter
