@@ -1,3 +1,4 @@
+// Stand-in for the maker's binary-diff library ZALDETIABinaryDiff (not served): applies a PK patch through Windows' msdelta.dll.
 using System;
 using System.Runtime.InteropServices;
 
