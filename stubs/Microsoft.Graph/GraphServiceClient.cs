@@ -14,9 +14,9 @@ namespace Microsoft.Graph
         Task AuthenticateRequestAsync(HttpRequestMessage request);
     }
 
+    /// <summary>The HTTP sender of the constructor's call form; EvtaNia hands in none, and requests go out through HttpClient.</summary>
     public interface IHttpProvider
     {
-        Task<HttpResponseMessage> SendAsync(HttpRequestMessage request);
     }
 
     public class GraphServiceClient
@@ -24,15 +24,13 @@ namespace Microsoft.Graph
         static readonly HttpClient http = new HttpClient();
         internal static readonly JsonSerializerSettings Json = new JsonSerializerSettings { NullValueHandling = NullValueHandling.Ignore };
 
-        public GraphServiceClient(IAuthenticationProvider authenticationProvider, IHttpProvider httpProvider = null)
-        {
-            AuthenticationProvider = authenticationProvider;
-            HttpProvider = httpProvider;
-        }
+        const string BaseUrl = "https://graph.microsoft.com/v1.0";
+        readonly IAuthenticationProvider authenticationProvider;
 
-        public string BaseUrl { get; set; } = "https://graph.microsoft.com/v1.0";
-        public IAuthenticationProvider AuthenticationProvider { get; }
-        public IHttpProvider HttpProvider { get; }
+        public GraphServiceClient(IAuthenticationProvider authenticationProvider, IHttpProvider httpProvider)
+        {
+            this.authenticationProvider = authenticationProvider;
+        }
 
         public SitesRequestBuilder Sites => new SitesRequestBuilder(this, BaseUrl + "/sites");
 
@@ -41,11 +39,8 @@ namespace Microsoft.Graph
             var request = new HttpRequestMessage(method, url);
             if (body != null)
                 request.Content = new StringContent(JsonConvert.SerializeObject(body, Json), Encoding.UTF8, "application/json");
-            if (AuthenticationProvider != null)
-                await AuthenticationProvider.AuthenticateRequestAsync(request).ConfigureAwait(false);
-            HttpResponseMessage response = HttpProvider != null
-                ? await HttpProvider.SendAsync(request).ConfigureAwait(false)
-                : await http.SendAsync(request).ConfigureAwait(false);
+            await authenticationProvider.AuthenticateRequestAsync(request).ConfigureAwait(false);
+            HttpResponseMessage response = await http.SendAsync(request).ConfigureAwait(false);
             string text = await response.Content.ReadAsStringAsync().ConfigureAwait(false);
             if (!response.IsSuccessStatusCode)
                 throw new HttpRequestException(string.Format("Code: {0}\nMessage: {1}", (int)response.StatusCode, text));

@@ -86,7 +86,7 @@ namespace Microsoft.Graph
             if (!string.IsNullOrEmpty(value)) query.Add(name + "=" + Uri.EscapeDataString(value));
         }
 
-        public string RequestUrl => query.Count == 0 ? url : url + "?" + string.Join("&", query);
+        protected string RequestUrl => query.Count == 0 ? url : url + "?" + string.Join("&", query);
     }
 
     public class EntityRequest<T> : BaseRequest
