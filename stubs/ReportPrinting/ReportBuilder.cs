@@ -19,6 +19,10 @@ namespace ReportPrinting
         public void AddPageHeader(string left, string center, string right)
             => _document.PageHeader = new[] { left, center, right };
 
+        /// <summary>
+        /// Plain, as the layout engine is a renderer's part and not rebuilt: whatever the direction,
+        /// the items that follow print one under another.
+        /// </summary>
         public void StartLinearLayout(Direction direction) { }
 
         public void FinishLinearLayout() { }
