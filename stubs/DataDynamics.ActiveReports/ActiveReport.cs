@@ -18,7 +18,7 @@ namespace DataDynamics.ActiveReports
     public class ActiveReport : System.IDisposable
     {
         /// <summary>The lines a page holds.</summary>
-        public const int LinesPerPage = 60;
+        private const int LinesPerPage = 60;
 
         private XmlElement m_oLayout;
         private volatile bool m_bCancelled;

@@ -16,7 +16,7 @@ namespace DataDynamics.ActiveReports.Viewer
     public class Viewer : UserControl
     {
         /// <summary>The ID of the toolbar's built-in print tool.</summary>
-        public const long PrintToolID = 2;
+        private const long PrintToolID = 2;
 
         private readonly ToolStrip m_oToolbar = new ToolStrip { Name = "toolbar" };
         private readonly System.Windows.Forms.TextBox m_oPages = new System.Windows.Forms.TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, WordWrap = false, Dock = DockStyle.Fill, Name = "pages" };
