@@ -64,16 +64,9 @@ namespace MindFusion.Scheduling.WinForms
         public Style Style { get; private set; }
     }
 
+    /// <summary>The visible month changed; its handler reads the calendar's Date.</summary>
     public class DateChangedEventArgs : EventArgs
     {
-        public DateChangedEventArgs(DateTime oldDate, DateTime newDate)
-        {
-            OldDate = oldDate;
-            NewDate = newDate;
-        }
-
-        public DateTime OldDate { get; private set; }
-        public DateTime NewDate { get; private set; }
     }
 
     public class ResourceDateEventArgs : EventArgs
@@ -145,7 +138,7 @@ namespace MindFusion.Scheduling.WinForms
                 DateTime old = m_dtDate;
                 m_dtDate = value.Date;
                 if ((old.Year != m_dtDate.Year || old.Month != m_dtDate.Month) && VisibleDateChanged != null)
-                    VisibleDateChanged(this, new DateChangedEventArgs(old, m_dtDate));
+                    VisibleDateChanged(this, new DateChangedEventArgs());
                 Invalidate();
             }
         }
@@ -176,7 +169,7 @@ namespace MindFusion.Scheduling.WinForms
         }
 
         /// <summary>The day at the point, or null outside the days.</summary>
-        public DateTime? DayAt(Point point)
+        private DateTime? DayAt(Point point)
         {
             for (int m = 0; m < Months; m++)
             {
