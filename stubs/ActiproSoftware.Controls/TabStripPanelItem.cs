@@ -14,7 +14,7 @@ namespace ActiproSoftware.Controls
             Content = content;
         }
 
-        public Control Content { get; }
+        private Control Content { get; }
 
         protected override void OnClick(EventArgs e)
         {
