@@ -13,7 +13,7 @@ namespace DataDynamics.ActiveReports.Document
         public List<string> Lines { get; private set; }
 
         /// <summary>Draws the page's lines from the top left of the bounds, one font height apart.</summary>
-        public void Draw(Graphics g, RectangleF bounds)
+        internal void Draw(Graphics g, RectangleF bounds)
         {
             using (Font font = new Font(FontFamily.GenericMonospace, 9f))
             {

@@ -33,7 +33,7 @@ namespace DataDynamics.ActiveReports.DataSources
         }
 
         /// <summary>Every record: the nodes RecordsetPattern selects (the document alone when none is set).</summary>
-        public XmlNodeList Records()
+        internal XmlNodeList Records()
         {
             XmlDocument doc = new XmlDocument();
             doc.XmlResolver = null;
