@@ -18,9 +18,6 @@ namespace Microsoft.Graph
 
     public class List : Entity
     {
-        [JsonProperty("displayName")]
-        public string DisplayName { get; set; }
-
         [JsonProperty("columns")]
         public List<ColumnDefinition> Columns { get; set; } = new List<ColumnDefinition>();
 
