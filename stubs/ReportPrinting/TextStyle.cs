@@ -8,7 +8,7 @@ namespace ReportPrinting
         private readonly Font _font;
 
         /// <summary>The font, at Size plus SizeDelta points.</summary>
-        public Font Font => new Font(_font.FontFamily, Size + SizeDelta, _font.Style);
+        internal Font Font => new Font(_font.FontFamily, Size + SizeDelta, _font.Style);
 
         public float Size { get; set; }
         public float SizeDelta { get; set; }
