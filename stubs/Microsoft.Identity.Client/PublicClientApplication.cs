@@ -16,7 +16,7 @@ namespace Microsoft.Identity.Client
             ClientId = clientId;
         }
 
-        public string ClientId { get; }
+        private string ClientId { get; }
 
         public Task<IEnumerable<IAccount>> GetAccountsAsync()
         {
