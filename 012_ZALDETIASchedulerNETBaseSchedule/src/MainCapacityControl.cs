@@ -1032,7 +1032,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised {
 			if (m_oConfig.ReleaseRelatedWOBySO == true) {
 				string cTempStr1 = "";
 				if (GetAssemblySequenceBySalesOrder(items, ref cTempStr1, ScheduleId, oAssemblyStatus)) {
-					if (TormeVex.ZALDETIABox.Show(
+					if (CommonLibrary.ZALDETIABox.Show(
 						"Do you want to release all related WorkOrder for this Sales Order # : " + cTempStr1 + " ?"
 						 , "Warning", MessageBoxButtons.YesNo) == DialogResult.Yes) {
 						items = allControl1.GetSelectedItems();

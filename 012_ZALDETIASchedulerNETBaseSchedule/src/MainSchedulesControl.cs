@@ -219,7 +219,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     case TormeVex.Scheduling.AssemblyStatus.WIP:
                         return wipControl1.GetViewPreference(m_oCurrentMasterSchedule.ScheduleID, false);
 
-                    case TormeVex.Scheduling.AssemblyStatus.Complete:
+                    case CommonLibrary.Scheduling.AssemblyStatus.Complete:
                         return completeControl1.GetViewPreference(m_oCurrentMasterSchedule.ScheduleID, false);
                 }
             }
@@ -2425,7 +2425,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     case TormeVex.Scheduling.AssemblyStatus.WIP:
                         return this.wipControl1.GetViewPreference(MasterScheduleID);
 
-                    case TormeVex.Scheduling.AssemblyStatus.Complete:
+                    case CommonLibrary.Scheduling.AssemblyStatus.Complete:
                         return this.completeControl1.GetViewPreference(MasterScheduleID);
                 }
             }
@@ -2448,7 +2448,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     case TormeVex.Scheduling.AssemblyStatus.WIP:
                         return this.wipControl1.GetViewPreference(MasterScheduleID);
 
-                    case TormeVex.Scheduling.AssemblyStatus.Complete:
+                    case CommonLibrary.Scheduling.AssemblyStatus.Complete:
                         return this.completeControl1.GetViewPreference(MasterScheduleID);
                 }
             }
@@ -2473,7 +2473,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         this.wipControl1.SetFocusItems();
                         break;
 
-                    case TormeVex.Scheduling.AssemblyStatus.Complete:
+                    case CommonLibrary.Scheduling.AssemblyStatus.Complete:
                         this.completeControl1.SetFocusItems();
                         break;
                 }
@@ -3003,7 +3003,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                             this.wipControl1.SetItems(collection);
                             break;
 
-                        case TormeVex.Scheduling.AssemblyStatus.Complete:
+                        case CommonLibrary.Scheduling.AssemblyStatus.Complete:
                             this.completeControl1.SetItems(collection);
                             break;
                     }
@@ -3044,7 +3044,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                     items = this.wipControl1.GetSelectedItems();
                                     break;
 
-                                case TormeVex.Scheduling.AssemblyStatus.Complete:
+                                case CommonLibrary.Scheduling.AssemblyStatus.Complete:
                                     items = this.completeControl1.GetSelectedItems();
                                     break;
                             }
@@ -3547,7 +3547,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     }
                 }
                 // The Batched tab reads by batch and does not use a filter session.
-                if (this.m_eCurrentStatusView != TormeVex.Scheduling.AssemblyStatus.Batch)
+                if (this.m_eCurrentStatusView != CommonLibrary.Scheduling.AssemblyStatus.Batch)
                 {
                     sessionID = this.m_oDataAccess.PopulateViewFilterIDs(viewFilterIDs);
                 }
@@ -3557,7 +3557,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     {
                         if (Type == (int)SchedulerActiveReportTypes.AssemblyCutList)
                         {
-                            if (this.m_eCurrentStatusView == TormeVex.Scheduling.AssemblyStatus.Batch)
+                            if (this.m_eCurrentStatusView == CommonLibrary.Scheduling.AssemblyStatus.Batch)
                             {
                                 this.m_oDataAccess.GetAssemblySequenceCutListViewItemsFromBatch(iView, viewFilterIDs, "", false);
                             }
@@ -3566,7 +3566,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                 this.DoRefreshViewRelatedScheduleCutList(iView, viewFilterIDs, num2, string.Empty, sessionID);
                             }
                         }
-                        else if (this.m_eCurrentStatusView == TormeVex.Scheduling.AssemblyStatus.Batch)
+                        else if (this.m_eCurrentStatusView == CommonLibrary.Scheduling.AssemblyStatus.Batch)
                         {
                             this.m_oDataAccess.GetAssemblySequenceViewItemsFromBatch(iView, viewFilterIDs, "", false);
                         }
@@ -3577,7 +3577,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     }
                     else
                     {
-                        if (this.m_eCurrentStatusView == TormeVex.Scheduling.AssemblyStatus.Batch)
+                        if (this.m_eCurrentStatusView == CommonLibrary.Scheduling.AssemblyStatus.Batch)
                         {
                             this.m_oDataAccess.GetWorkOrderViewItemsFromBatch(iView, viewFilterIDs, false);
                         }
@@ -3690,7 +3690,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         result = this.wipControl1.GetSelectedItems();
                         break;
 
-                    case TormeVex.Scheduling.AssemblyStatus.Complete:
+                    case CommonLibrary.Scheduling.AssemblyStatus.Complete:
                         result = this.completeControl1.GetSelectedItems();
                         break;
                 }
@@ -3709,21 +3709,21 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 switch (this.m_eCurrentStatusView)
                 {
-                    case TormeVex.Scheduling.AssemblyStatus.Pending:
+                    case CommonLibrary.Scheduling.AssemblyStatus.Pending:
                         result = this.pendingControl1.GetSelectedItems();
                         break;
 
-                    case TormeVex.Scheduling.AssemblyStatus.WIP:
+                    case CommonLibrary.Scheduling.AssemblyStatus.WIP:
                         result = this.wipControl1.GetSelectedItems();
                         break;
 
-                    case TormeVex.Scheduling.AssemblyStatus.Batch:
+                    case CommonLibrary.Scheduling.AssemblyStatus.Batch:
                         // Batched selections arrive as strings of IDs and are wrapped in bare tags
                         // that carry only SequenceID.
                         result = (from x in ctlBatch.GetSelectedItems(true) select new ViewTag() { SequenceID = Convert.ToInt32(x) }).ToList<ZALDETIA.View.IViewTag>();
                         break;
 
-                    case TormeVex.Scheduling.AssemblyStatus.Complete:
+                    case CommonLibrary.Scheduling.AssemblyStatus.Complete:
                         result = this.completeControl1.GetSelectedItems();
                         break;
                 }
@@ -3754,7 +3754,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         list = this.wipControl1.GetSelectedItems();
                         break;
 
-                    case TormeVex.Scheduling.AssemblyStatus.Complete:
+                    case CommonLibrary.Scheduling.AssemblyStatus.Complete:
                         list = this.completeControl1.GetSelectedItems();
                         break;
                 }

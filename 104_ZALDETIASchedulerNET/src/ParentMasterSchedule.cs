@@ -73,7 +73,7 @@ namespace ZALDETIA.SchedulerNET
         public string GetSerialization()
         {
             StringBuilder Memory = new StringBuilder();
-            XmlWriter xoXML = XmlWriter.Create(Memory, TormeVex.XmlSettingHelper.GetSettings());
+            XmlWriter xoXML = XmlWriter.Create(Memory, CommonLibrary.XmlSettingHelper.GetSettings());
 
             xoXML.WriteStartElement("parentmasterschedulelist");
             // Version is written as an attribute on the root element.

@@ -6,7 +6,7 @@ namespace ZALDETIA.SchedulerNET
     /// </summary>
     public struct PurchasingTagObject
 	{
-        public TormeVex.Scheduling.WorkOrder WorkOrderObj;
-        public TormeVex.Scheduling.PurchaseItem PurchaseItemObj;
+        public CommonLibrary.Scheduling.WorkOrder WorkOrderObj;
+        public CommonLibrary.Scheduling.PurchaseItem PurchaseItemObj;
 	}
 }

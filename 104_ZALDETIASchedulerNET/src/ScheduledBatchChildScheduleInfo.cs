@@ -14,12 +14,12 @@ namespace ZALDETIA.SchedulerNET
         /// Keyed by MachineID and report ID, so each machine or report is held at most once; a
         /// later duplicate is ignored, not swapped in.
         /// </summary>
-        private Dictionary<int, TormeVex.Scheduling.Machine> Machines = null;
+        private Dictionary<int, CommonLibrary.Scheduling.Machine> Machines = null;
         private Dictionary<string, SchedulerActiveReport> Reports = null;
 
         public ScheduledBatchChildScheduleInfo()
         {
-            Machines = new Dictionary<int, TormeVex.Scheduling.Machine>();
+            Machines = new Dictionary<int, CommonLibrary.Scheduling.Machine>();
             Reports = new Dictionary<string, SchedulerActiveReport>();
         }
 
@@ -28,7 +28,7 @@ namespace ZALDETIA.SchedulerNET
         /// </summary>
         /// <param name="Machines"></param>
         /// <param name="Reports"></param>
-        public ScheduledBatchChildScheduleInfo(ICollection<TormeVex.Scheduling.Machine> Machines, ArrayList Reports)
+        public ScheduledBatchChildScheduleInfo(ICollection<CommonLibrary.Scheduling.Machine> Machines, ArrayList Reports)
             : this()
         {
             AddMachineList(Machines);
@@ -39,7 +39,7 @@ namespace ZALDETIA.SchedulerNET
         /// This List overload exists beside the ICollection one so a List argument does not resolve
         /// ambiguously.
         /// </summary>
-        public ScheduledBatchChildScheduleInfo(List<TormeVex.Scheduling.Machine> Machines, ArrayList Reports)
+        public ScheduledBatchChildScheduleInfo(List<CommonLibrary.Scheduling.Machine> Machines, ArrayList Reports)
             : this()
         {
             AddMachineList(Machines);
@@ -71,17 +71,17 @@ namespace ZALDETIA.SchedulerNET
             }
         }
 
-        public void AddMachineList(ICollection<TormeVex.Scheduling.Machine> Machines)
+        public void AddMachineList(ICollection<CommonLibrary.Scheduling.Machine> Machines)
         {
-            foreach (TormeVex.Scheduling.Machine machine in Machines)
+            foreach (CommonLibrary.Scheduling.Machine machine in Machines)
             {
                 AddMachine(machine);
             }
         }
 
-        public void AddMachineList(List<TormeVex.Scheduling.Machine> Machines)
+        public void AddMachineList(List<CommonLibrary.Scheduling.Machine> Machines)
         {
-            foreach (TormeVex.Scheduling.Machine machine in Machines)
+            foreach (CommonLibrary.Scheduling.Machine machine in Machines)
             {
                 AddMachine(machine);
             }
@@ -91,7 +91,7 @@ namespace ZALDETIA.SchedulerNET
         /// Add a machine to the list of machines
         /// </summary>
         /// <param name="oMachine"></param>
-        public void AddMachine(TormeVex.Scheduling.Machine oMachine)
+        public void AddMachine(CommonLibrary.Scheduling.Machine oMachine)
         {
             // First one added wins; adding the same MachineID again keeps the original object.
             if (Machines.ContainsKey(oMachine.MachineID) == false)
@@ -120,7 +120,7 @@ namespace ZALDETIA.SchedulerNET
             AddReport(sReport);
         }
 
-        public void RemoveMachine(TormeVex.Scheduling.Machine machine)
+        public void RemoveMachine(CommonLibrary.Scheduling.Machine machine)
         {
             RemoveMachine(machine.MachineID);
         }
@@ -159,12 +159,12 @@ namespace ZALDETIA.SchedulerNET
             return Reports.Values;
         }
 
-        public ICollection<TormeVex.Scheduling.Machine> GetMachines()
+        public ICollection<CommonLibrary.Scheduling.Machine> GetMachines()
         {
             return Machines.Values;
         }
 
-        public bool ContainsMachine(TormeVex.Scheduling.Machine machine)
+        public bool ContainsMachine(CommonLibrary.Scheduling.Machine machine)
         {
             return ContainsMachine(machine.MachineID);
         }

@@ -197,7 +197,7 @@ namespace ZALDETIA.SchedulerNET
             //Create XML Serialization for procedure call...
             System.Text.StringBuilder serialStr = new System.Text.StringBuilder();
 
-            System.Xml.XmlWriter Writer = System.Xml.XmlWriter.Create(serialStr, TormeVex.XmlSettingHelper.GetSettings());
+            System.Xml.XmlWriter Writer = System.Xml.XmlWriter.Create(serialStr, CommonLibrary.XmlSettingHelper.GetSettings());
 
             Writer.WriteStartElement("Location");
 

@@ -100,7 +100,7 @@ namespace ZALDETIA.SchedulerNET
             bool badOrder = true;
 
             StringBuilder sb = new StringBuilder();
-			XmlWriter w = XmlWriter.Create(sb, TormeVex.XmlSettingHelper.GetSettings());
+			XmlWriter w = XmlWriter.Create(sb, CommonLibrary.XmlSettingHelper.GetSettings());
             w.WriteStartElement("PurchaseOrderXML");
             //Just putting in the Branch Info 
             w.WriteStartElement("Branch");
@@ -687,7 +687,7 @@ namespace ZALDETIA.SchedulerNET
         {
             // only the purchased parts that have been received are written
             StringBuilder sb = new StringBuilder();
-            XmlWriter w = XmlWriter.Create(sb, TormeVex.XmlSettingHelper.GetSettings());
+            XmlWriter w = XmlWriter.Create(sb, CommonLibrary.XmlSettingHelper.GetSettings());
             // This running cost total is never written to the output.
             double itemTotalCost = 0;
             int currentLineNumber = 0;

@@ -266,7 +266,7 @@ namespace ZALDETIA.SchedulerNET
             // Reading a field of a row in the Deleted state throws, so those rows are skipped.
             if (Row.RowState != DataRowState.Deleted)
             {
-                if (Convert.ToByte(Row["FilterType"]) != (byte)TormeVex.Purchasing.VendorDiscountFilterType.Quantity)
+                if (Convert.ToByte(Row["FilterType"]) != (byte)CommonLibrary.Purchasing.VendorDiscountFilterType.Quantity)
                 {
                     if (Row["Name"].ToString().Length == 0)
                     {
@@ -275,7 +275,7 @@ namespace ZALDETIA.SchedulerNET
                     }
                 }
 
-                if (valid && Convert.ToByte(Row["FilterType"]) == (byte)TormeVex.Purchasing.VendorDiscountFilterType.Item)
+                if (valid && Convert.ToByte(Row["FilterType"]) == (byte)CommonLibrary.Purchasing.VendorDiscountFilterType.Item)
                 {
                     // A new row's combo cells stay DBNull until entered, because CellEnter only
                     // fills them then. A row whose Type cell was never entered fails here.
@@ -290,7 +290,7 @@ namespace ZALDETIA.SchedulerNET
                         m_sErrorMessage = "Please enter a value for each Item Filter.";
                     }
                 }
-                else if (valid && Convert.ToByte(Row["FilterType"]) == (byte)TormeVex.Purchasing.VendorDiscountFilterType.Range)
+                else if (valid && Convert.ToByte(Row["FilterType"]) == (byte)CommonLibrary.Purchasing.VendorDiscountFilterType.Range)
                 {
                     if (Row["RangeFilterMethod"] == DBNull.Value || Convert.ToByte(Row["RangeFilterMethod"]) < 0)
                     {
@@ -436,7 +436,7 @@ namespace ZALDETIA.SchedulerNET
         {
             // The tab index is compared with the numeric value of Range, so the order of the tabs
             // must follow the enum. Any other tab shows Item filters.
-            if (tabControl1.SelectedIndex == (int)TormeVex.Purchasing.VendorDiscountFilterType.Range)
+            if (tabControl1.SelectedIndex == (int)CommonLibrary.Purchasing.VendorDiscountFilterType.Range)
             {
                 m_eFilterType = VendorDiscountFilterType.Range;
                 dgvFilters.Columns["ItemFilterType"].Visible = false;

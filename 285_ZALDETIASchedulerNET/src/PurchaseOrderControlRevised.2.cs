@@ -159,7 +159,7 @@ namespace ZALDETIA.SchedulerNET
             int numInProgressStatus = 0;
             int numVoidStatus = 0;
 
-            foreach (TormeVex.Purchasing.PurchasedPartsGroup ppg in m_oPurchaseOrder.PurchasedPartsGroups)
+            foreach (CommonLibrary.Purchasing.PurchasedPartsGroup ppg in m_oPurchaseOrder.PurchasedPartsGroups)
             {
                 // Lines flagged for deletion still sit in the list, so they are skipped here to
                 // keep them out of the status totals.
@@ -167,15 +167,15 @@ namespace ZALDETIA.SchedulerNET
                 {
                     totalItems++;
 
-                    if (ppg.Status == TormeVex.Scheduling.PurchasedPartStatusEnum.Closed)
+                    if (ppg.Status == CommonLibrary.Scheduling.PurchasedPartStatusEnum.Closed)
                     {
                         numClosedStatus++;
                     }
-                    else if (ppg.Status == TormeVex.Scheduling.PurchasedPartStatusEnum.Open)
+                    else if (ppg.Status == CommonLibrary.Scheduling.PurchasedPartStatusEnum.Open)
                     {
                         numOpenStatus++;
                     }
-                    else if (ppg.Status == TormeVex.Scheduling.PurchasedPartStatusEnum.Approved)
+                    else if (ppg.Status == CommonLibrary.Scheduling.PurchasedPartStatusEnum.Approved)
                     {
                         numApprovedStatus++;
                     }
@@ -193,19 +193,19 @@ namespace ZALDETIA.SchedulerNET
             // Set the order status based off of the part status
             if (numClosedStatus > 0 && numClosedStatus >= (totalItems - numVoidStatus))
             {
-                this.SelectComboStatusEnumValue(TormeVex.Scheduling.PurchasedPartStatusEnum.Closed);
+                this.SelectComboStatusEnumValue(CommonLibrary.Scheduling.PurchasedPartStatusEnum.Closed);
             }
             else if ((numClosedStatus >= 1 && (numApprovedStatus > 0 || numOpenStatus > 0)) || (numInProgressStatus > 0))
             {
-                this.SelectComboStatusEnumValue(TormeVex.Scheduling.PurchasedPartStatusEnum.InProgress);
+                this.SelectComboStatusEnumValue(CommonLibrary.Scheduling.PurchasedPartStatusEnum.InProgress);
             }
             else if (numVoidStatus == totalItems)
             {
-                this.SelectComboStatusEnumValue(TormeVex.Scheduling.PurchasedPartStatusEnum.Void);
+                this.SelectComboStatusEnumValue(CommonLibrary.Scheduling.PurchasedPartStatusEnum.Void);
             }
             else
             {
-                this.SelectComboStatusEnumValue(TormeVex.Scheduling.PurchasedPartStatusEnum.Approved);
+                this.SelectComboStatusEnumValue(CommonLibrary.Scheduling.PurchasedPartStatusEnum.Approved);
             }
         }
 
@@ -297,7 +297,7 @@ namespace ZALDETIA.SchedulerNET
         {
             this.CheckStatusPO();
 
-            TormeVex.Purchasing.PurchasedPartsGroup PPG = this.GetSelectedPartGroup();
+            CommonLibrary.Purchasing.PurchasedPartsGroup PPG = this.GetSelectedPartGroup();
 
             if (PPG != null)
             {
@@ -306,7 +306,7 @@ namespace ZALDETIA.SchedulerNET
                 m_UpdatingDataGrid = true;
 
                 // this will block any PO_Specials that should not be edited.
-                if (PPG.Status == TormeVex.Scheduling.PurchasedPartStatusEnum.Void)
+                if (PPG.Status == CommonLibrary.Scheduling.PurchasedPartStatusEnum.Void)
                 {
                     return;
                 }
@@ -322,7 +322,7 @@ namespace ZALDETIA.SchedulerNET
                 }
                 else if (this.cboBranches.SelectedItem != null)
                 {
-                    VendorPartLocation = m_oDA.GetVendorPartLocation(PPG.ItemMasterID, ((TormeVex.Purchasing.POBranch)this.cboBranches.SelectedItem).BranchID, m_oPurchaseOrder.VendorID);
+                    VendorPartLocation = m_oDA.GetVendorPartLocation(PPG.ItemMasterID, ((CommonLibrary.Purchasing.POBranch)this.cboBranches.SelectedItem).BranchID, m_oPurchaseOrder.VendorID);
                 }
 
                 if (this.cboBranches.SelectedItem != null && this.cboVendors.SelectedItem != null)
@@ -331,8 +331,8 @@ namespace ZALDETIA.SchedulerNET
                     // The dialog opens read-only when a status is selected or the line is not
                     // ItemMaster. In other words, only ItemMaster lines with no status selected
                     // can be edited.
-                    frm.Initialize(this.ParentForm.Icon, !this.IsSelectedStatusNone() || !(PPG.Type == TormeVex.Purchasing.PurchaseOrderType.ItemMaster), this.IsNewItem(PPG), this.dtpExpectedDate.Value, m_oPurchaseOrder, PPG, this.m_oAppObject, this.m_oDA, this, VendorPartLocation);
-                    frm.WorkOrderNumberVisible = PPG.Type == TormeVex.Purchasing.PurchaseOrderType.ItemMaster;
+                    frm.Initialize(this.ParentForm.Icon, !this.IsSelectedStatusNone() || !(PPG.Type == CommonLibrary.Purchasing.PurchaseOrderType.ItemMaster), this.IsNewItem(PPG), this.dtpExpectedDate.Value, m_oPurchaseOrder, PPG, this.m_oAppObject, this.m_oDA, this, VendorPartLocation);
+                    frm.WorkOrderNumberVisible = PPG.Type == CommonLibrary.Purchasing.PurchaseOrderType.ItemMaster;
                     frm.ShowDialog();
                     if (frm.DialogResult != DialogResult.Cancel)
                     {
@@ -341,7 +341,7 @@ namespace ZALDETIA.SchedulerNET
 
                         // Only the edited line is checked for a variance reason, using the order's
                         // stored status rather than the one shown in the combo box.
-                        this.ProcessVarianceReasonForPurchasePartGroupsThatNeedOne(new List<TormeVex.Purchasing.PurchasedPartsGroup>() { PPG }, m_oPurchaseOrder.Status);
+                        this.ProcessVarianceReasonForPurchasePartGroupsThatNeedOne(new List<CommonLibrary.Purchasing.PurchasedPartsGroup>() { PPG }, m_oPurchaseOrder.Status);
                     }
                 }
                 else
@@ -385,7 +385,7 @@ namespace ZALDETIA.SchedulerNET
             }
         }
         
-        public void UpdateEditedPart(TormeVex.Purchasing.PurchasedPartsGroup oPPG, string Cost, string Description, TormeVex.Scheduling.PurchasedPartStatusEnum Status, DateTime PartPromisedDate, string PurchaseUoM, double ConversionFactor, bool IsOutstanding, bool UpdateAllComments, string Comment, string WorkOrderNumber, double ReceivedQuantity, DateTime PartExpectedDate, bool IsOverwriteExpectedDate, string VendorPartNumber, double Quantity, bool QuantitiesWereEditable, string GLAccountNumber, string Rack, string Slot)
+        public void UpdateEditedPart(TormeVex.Purchasing.PurchasedPartsGroup oPPG, string Cost, string Description, CommonLibrary.Scheduling.PurchasedPartStatusEnum Status, DateTime PartPromisedDate, string PurchaseUoM, double ConversionFactor, bool IsOutstanding, bool UpdateAllComments, string Comment, string WorkOrderNumber, double ReceivedQuantity, DateTime PartExpectedDate, bool IsOverwriteExpectedDate, string VendorPartNumber, double Quantity, bool QuantitiesWereEditable, string GLAccountNumber, string Rack, string Slot)
         {
             // Any edit flags the line to be reintegrated on save.
             oPPG.Reintegrate = true;
@@ -488,7 +488,7 @@ namespace ZALDETIA.SchedulerNET
             if ((m_alVariance != null))
             {
                 // Variance entries are only kept up to date once the order has moved past Open.
-                if ((m_PurchaseOrderOriginalStatus != TormeVex.Scheduling.PurchasedPartStatusEnum.Open))
+                if ((m_PurchaseOrderOriginalStatus != CommonLibrary.Scheduling.PurchasedPartStatusEnum.Open))
                 {
                     bool sameVariance = false;
                     //check for item master to have variance in variance list
@@ -653,7 +653,7 @@ namespace ZALDETIA.SchedulerNET
 
                             // The status shown in the combo box, not the stored one, decides which
                             // lines need a variance reason.
-                            var status = this.GetEnumValueFromDisplayString<TormeVex.Scheduling.PurchasedPartStatusEnum>(this.comboStatus.SelectedItem.ToString());
+                            var status = this.GetEnumValueFromDisplayString<CommonLibrary.Scheduling.PurchasedPartStatusEnum>(this.comboStatus.SelectedItem.ToString());
 
                             // variance reasons - we must have a variance for anything.
                             if (m_oDA.SchedulerConfiguration.ShowVarianceReasons)
@@ -686,10 +686,10 @@ namespace ZALDETIA.SchedulerNET
 
                             if (m_bSetPrintSecurity)  // This flag will be set meaning this is a PO and either faxing or emailing is on
                             {
-                                TormeVex.Purchasing.POVendor SelectedVendor = (TormeVex.Purchasing.POVendor)cboVendors.SelectedItem;
+                                CommonLibrary.Purchasing.POVendor SelectedVendor = (CommonLibrary.Purchasing.POVendor)cboVendors.SelectedItem;
                                 m_iPOFaxEmailMethod = SelectedVendor.POFaxEmailMethod;  //value of 1 or 2 indicates faxing or emailing is on
                                 m_sSelectedVendor = SelectedVendor.Name;
-                                m_sSelectedLocation = ((TormeVex.Purchasing.POBranch)(cboBranches.SelectedItem)).Name;
+                                m_sSelectedLocation = ((CommonLibrary.Purchasing.POBranch)(cboBranches.SelectedItem)).Name;
                             }
                             //Lock release code has been removed here as this code needs to occur after the decision to unlock has been made so
                             //potential actions here (e.g. printing) do not release lock resulting in a possible undesired opening of form.
@@ -719,7 +719,7 @@ namespace ZALDETIA.SchedulerNET
                                 // maybe the user just checked the PO approval checkbox but then didn't meet the requirements so we need to uncheck it and hide Approved and Date Approved controls
                                 if (this.chkPOApproval.Checked == true)
                                 {
-                                    if (this.m_oOriginalStatus == TormeVex.Scheduling.PurchasedPartStatusEnum.UnApproved)
+                                    if (this.m_oOriginalStatus == CommonLibrary.Scheduling.PurchasedPartStatusEnum.UnApproved)
                                     {
                                         // Approval mail goes to the creator only when someone else
                                         // approved an order that was UnApproved when it was
@@ -753,17 +753,17 @@ namespace ZALDETIA.SchedulerNET
                             if (m_oDA.SchedulerConfiguration != null && m_oDA.SchedulerConfiguration.BnBView != string.Empty && (m_oPurchaseOrder.PurchaseOrderType != TormeVex.Purchasing.PurchaseOrderType.ItemMaster)
                                 && m_oDA.SchedulerConfiguration.BnBVendor != string.Empty && GetVendor() == m_oPurchaseOrder.VendorID && m_oPurchaseOrder.VendorID != 0)
                             {
-                                if (TormeVex.ZALDETIABox.Show("Generate B&B file?", "Purchase Order", MessageBoxButtons.YesNo) == DialogResult.Yes)
+                                if (CommonLibrary.ZALDETIABox.Show("Generate B&B file?", "Purchase Order", MessageBoxButtons.YesNo) == DialogResult.Yes)
                                     CreateBnBView();
                             }
                             if (m_oDA.SchedulerConfiguration != null && m_oDA.SchedulerConfiguration.PODecraliteImage && m_oPurchaseOrder.PurchaseOrderType == TormeVex.Purchasing.PurchaseOrderType.Unit)
                             {
-                                if (TormeVex.ZALDETIABox.Show("Generate Decralite image files?", "Purchase Order", MessageBoxButtons.YesNo) == DialogResult.Yes)
+                                if (CommonLibrary.ZALDETIABox.Show("Generate Decralite image files?", "Purchase Order", MessageBoxButtons.YesNo) == DialogResult.Yes)
                                     CreateDFXFile();
                             }
                             if (m_oDA.SchedulerConfiguration != null && m_oDA.SchedulerConfiguration.GlassExportView && (m_oPurchaseOrder.PurchaseOrderType != TormeVex.Purchasing.PurchaseOrderType.ItemMaster))
                             {
-                                if (TormeVex.ZALDETIABox.Show("Generate glass export file?", "Purchase Order", MessageBoxButtons.YesNo) == DialogResult.Yes)
+                                if (CommonLibrary.ZALDETIABox.Show("Generate glass export file?", "Purchase Order", MessageBoxButtons.YesNo) == DialogResult.Yes)
                                     CreateGlassExportFile();
                             }
                             // Vendor Integration End
@@ -778,7 +778,7 @@ namespace ZALDETIA.SchedulerNET
                         {
                             // The save is refused because the lock check failed. When closing, the
                             // lock is still released and the dialog returns Cancel.
-                            TormeVex.ZALDETIABox.Show("This PO or another PO on the vendor shipment is currently locked by another user.  You cannot save at this time.", "Purchase Order Save");
+                            CommonLibrary.ZALDETIABox.Show("This PO or another PO on the vendor shipment is currently locked by another user.  You cannot save at this time.", "Purchase Order Save");
 
                             if (CloseForm)
                             {
@@ -812,16 +812,16 @@ namespace ZALDETIA.SchedulerNET
         /// Quantity will decide the part states
         /// </summary>
         /// <param name="purchasedPartsGroups"></param>
-        private void UpdatePurchasePartGroupsStatus(List<TormeVex.Purchasing.PurchasedPartsGroup> purchasedPartsGroups)
+        private void UpdatePurchasePartGroupsStatus(List<CommonLibrary.Purchasing.PurchasedPartsGroup> purchasedPartsGroups)
         {
-            foreach (TormeVex.Purchasing.PurchasedPartsGroup ppg in purchasedPartsGroups)
+            foreach (CommonLibrary.Purchasing.PurchasedPartsGroup ppg in purchasedPartsGroups)
             {
                 double roundedQuantity;
                 // The combo box showing Closed forces every line to Closed only when the user set
                 // it by hand. Otherwise each line's status comes from its quantities.
-                if (this.IsComboStatusSelectedItemSetTo(TormeVex.Scheduling.PurchasedPartStatusEnum.Closed) && m_bPOWasManuallySetToClosed)
+                if (this.IsComboStatusSelectedItemSetTo(CommonLibrary.Scheduling.PurchasedPartStatusEnum.Closed) && m_bPOWasManuallySetToClosed)
                 {
-                    ppg.Status = TormeVex.Scheduling.PurchasedPartStatusEnum.Closed;
+                    ppg.Status = CommonLibrary.Scheduling.PurchasedPartStatusEnum.Closed;
                 }
                 else
                 {
@@ -839,15 +839,15 @@ namespace ZALDETIA.SchedulerNET
 
                     if (isFulfilled)
                     {
-                        ppg.Status = TormeVex.Scheduling.PurchasedPartStatusEnum.Closed;
+                        ppg.Status = CommonLibrary.Scheduling.PurchasedPartStatusEnum.Closed;
                     }
                     else if (isPartiallyFulfilled)
                     {
-                        ppg.Status = TormeVex.Scheduling.PurchasedPartStatusEnum.InProgress;
+                        ppg.Status = CommonLibrary.Scheduling.PurchasedPartStatusEnum.InProgress;
                     }
                     else
                     {
-                        ppg.Status = TormeVex.Scheduling.PurchasedPartStatusEnum.Approved;
+                        ppg.Status = CommonLibrary.Scheduling.PurchasedPartStatusEnum.Approved;
                     }
                 }
             }
@@ -856,7 +856,7 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>
         /// Checks in the Purchase Order needs IDYA.
         /// </summary>
-        private bool ProcessVarianceReasonForPurchasePartGroupsThatNeedOne(List<TormeVex.Purchasing.PurchasedPartsGroup> purchasedPartsGroup, TormeVex.Scheduling.PurchasedPartStatusEnum purchaseOrderStatus)
+        private bool ProcessVarianceReasonForPurchasePartGroupsThatNeedOne(List<CommonLibrary.Purchasing.PurchasedPartsGroup> purchasedPartsGroup, CommonLibrary.Scheduling.PurchasedPartStatusEnum purchaseOrderStatus)
         {
             // Returns true when no line needs a reason; otherwise returns the result of the
             // variance editor.
@@ -875,15 +875,15 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>
         /// A closed, non-void line without a variance reason whose received quantity differs from the ordered quantity needs a variance reason.
         /// </summary>
-        private bool DoesPurchasedPartGroupNeedaVarianceReason(TormeVex.Purchasing.PurchasedPartsGroup ppg, TormeVex.Scheduling.PurchasedPartStatusEnum purchaseOrderStatus)
+        private bool DoesPurchasedPartGroupNeedaVarianceReason(CommonLibrary.Purchasing.PurchasedPartsGroup ppg, CommonLibrary.Scheduling.PurchasedPartStatusEnum purchaseOrderStatus)
         {
             bool hasNoVarianceReason = ppg.VarianceReasonID == 0;
             // Rounding to 4 places stops float error from asking for a reason when the quantities
             // are really equal.
             bool isUnderReceived = Math.Round(ppg.PreviousQuantityReceived + ppg.QuantityReceived, 4) < Math.Round(ppg.Quantity, 4);
             bool isOverReceived = Math.Round(ppg.PreviousQuantityReceived + ppg.QuantityReceived, 4) > Math.Round(ppg.Quantity, 4);
-            bool isClosed = ppg.Status == TormeVex.Scheduling.PurchasedPartStatusEnum.Closed || purchaseOrderStatus == TormeVex.Scheduling.PurchasedPartStatusEnum.Closed;
-            bool isVoid = ppg.Status == TormeVex.Scheduling.PurchasedPartStatusEnum.Void;
+            bool isClosed = ppg.Status == CommonLibrary.Scheduling.PurchasedPartStatusEnum.Closed || purchaseOrderStatus == CommonLibrary.Scheduling.PurchasedPartStatusEnum.Closed;
+            bool isVoid = ppg.Status == CommonLibrary.Scheduling.PurchasedPartStatusEnum.Void;
 
             return hasNoVarianceReason && isClosed && !isVoid && (isUnderReceived || isOverReceived);
         }
@@ -952,13 +952,13 @@ namespace ZALDETIA.SchedulerNET
                     // rather than CRLF.
                     oDataToWrite = oDataToWrite.Remove(oDataToWrite.Length - 1, 1).Append("\n");
                     int lineCount = 1;
-                    foreach (TormeVex.Purchasing.PurchasedPartsGroup ppg in m_oPurchaseOrder.PurchasedPartsGroups)
+                    foreach (CommonLibrary.Purchasing.PurchasedPartsGroup ppg in m_oPurchaseOrder.PurchasedPartsGroups)
                     {
                         // get warehouse
                         string warehouse = m_oDA.GetBranch(m_oPurchaseOrder.ShippingAddressID).Rows[0]["Name"].ToString();
                         oDataToWrite.Append(m_oPurchaseOrder.PurchaseOrderNumber.ToString() + "," + lineCount.ToString() + "," + warehouse + "," + m_oPurchaseOrder.ExpectedDate.ToShortDateString() + ",");
                         ZALDETIA.View.IView poView = oView.CloneMe();
-                        if (ppg.Type == TormeVex.Purchasing.PurchaseOrderType.ItemMaster)
+                        if (ppg.Type == CommonLibrary.Purchasing.PurchaseOrderType.ItemMaster)
                         {
                             if (ppg.ItemMasterID != 0)
                             {
@@ -1003,7 +1003,7 @@ namespace ZALDETIA.SchedulerNET
             }
             else
             {
-                TormeVex.ZALDETIABox.Show("No match view for B && B View \nNo B && B File Generated.", "B & B View", MessageBoxButtons.OK);
+                CommonLibrary.ZALDETIABox.Show("No match view for B && B View \nNo B && B File Generated.", "B & B View", MessageBoxButtons.OK);
             }
         }
     }

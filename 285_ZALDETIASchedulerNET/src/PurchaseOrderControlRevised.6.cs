@@ -10,7 +10,7 @@ namespace ZALDETIA.SchedulerNET
     public partial class PurchaseOrderControlRevised : UserControl
     {
      #region Parts Grid and Page Management
-        private void CancelPart(TormeVex.Purchasing.PurchasedPartsGroup ppgToCancel)
+        private void CancelPart(CommonLibrary.Purchasing.PurchasedPartsGroup ppgToCancel)
         {
             List<int> purchasedPartsGroupsToDelete = new List<int>();
             if (m_oPurchaseOrder.PurchasedPartsGroups != null)
@@ -19,11 +19,11 @@ namespace ZALDETIA.SchedulerNET
                 // being iterated never shrinks mid-loop and no element is skipped.
                 for (int i = 0; i < m_oPurchaseOrder.PurchasedPartsGroups.Count; i++)
                 {
-                    TormeVex.Purchasing.PurchasedPartsGroup purchasedPartsGroup = m_oPurchaseOrder.PurchasedPartsGroups[i];
+                    CommonLibrary.Purchasing.PurchasedPartsGroup purchasedPartsGroup = m_oPurchaseOrder.PurchasedPartsGroups[i];
 
                     // The branch is chosen by the status of the line passed in, not of the line
                     // being visited, so one call either cancels or restores and never both.
-                    if (ppgToCancel.Status != TormeVex.Scheduling.PurchasedPartStatusEnum.PO_CANCELED) //marking as canceled
+                    if (ppgToCancel.Status != CommonLibrary.Scheduling.PurchasedPartStatusEnum.PO_CANCELED) //marking as canceled
                     {
                         //update the part in the PurchasedPartsGroups that it should be cancelled
                         if (!purchasedPartsGroup.IsNew && purchasedPartsGroup.PurchasedPartsGroupID == ppgToCancel.PurchasedPartsGroupID)
@@ -91,7 +91,7 @@ namespace ZALDETIA.SchedulerNET
             bool autoSaveNeeded = false;
             // The prompt appears only when the whole order started out canceled and the toolbar
             // offers "UnCancel". Restoring one of its lines then forces a save and close.
-            if (tlbCancel.Text == "UnCancel" && m_PurchaseOrderOriginalStatus  == TormeVex.Scheduling.PurchasedPartStatusEnum.PO_CANCELED)
+            if (tlbCancel.Text == "UnCancel" && m_PurchaseOrderOriginalStatus  == CommonLibrary.Scheduling.PurchasedPartStatusEnum.PO_CANCELED)
             {
                 // ask the client if save is desired
                 var result = MessageBox.Show("You have uncancelled a line in a cancelled PO. To ensure the PO is in the correct status, the form will save and close. Reopen the PO to make further changes." +
@@ -171,10 +171,10 @@ namespace ZALDETIA.SchedulerNET
                             {
                                 if (dr == DialogResult.Yes)
                                 {
-                                    foreach (TormeVex.Purchasing.PurchasedPartsGroup ppg in m_oPurchaseOrder.PurchasedPartsGroups)
+                                    foreach (CommonLibrary.Purchasing.PurchasedPartsGroup ppg in m_oPurchaseOrder.PurchasedPartsGroups)
                                     {
-                                        if (ppg.Status == TormeVex.Scheduling.PurchasedPartStatusEnum.RECEIVED_ITEMS
-                                            || ppg.Status == TormeVex.Scheduling.PurchasedPartStatusEnum.PARTIALLY_RECEIVED)
+                                        if (ppg.Status == CommonLibrary.Scheduling.PurchasedPartStatusEnum.RECEIVED_ITEMS
+                                            || ppg.Status == CommonLibrary.Scheduling.PurchasedPartStatusEnum.PARTIALLY_RECEIVED)
                                         {
                                             // The total received is the quantity received before
                                             // plus the quantity received now, and it is passed
@@ -230,15 +230,15 @@ namespace ZALDETIA.SchedulerNET
 
         private void tlbMoveUp_Click(object sender, EventArgs e)
         {
-            MoveLineByOne(TormeVex.Purchasing.DirectionToMove.UP);
+            MoveLineByOne(CommonLibrary.Purchasing.DirectionToMove.UP);
         }
 
         private void tlbMoveDown_Click(object sender, EventArgs e)
         {
-            MoveLineByOne(TormeVex.Purchasing.DirectionToMove.DOWN);
+            MoveLineByOne(CommonLibrary.Purchasing.DirectionToMove.DOWN);
         }
 
-        private void MoveLineByOne(TormeVex.Purchasing.DirectionToMove direction)
+        private void MoveLineByOne(CommonLibrary.Purchasing.DirectionToMove direction)
         {
             // While a manual edit is pending, the move buttons only validate and re-sort that
             // edit. The user has to press the button again to move the line.
@@ -259,14 +259,14 @@ namespace ZALDETIA.SchedulerNET
 
                 // The guards stop a move up from the first row or a move down from the last row,
                 // so the neighbouring row index always exists.
-                if (direction == TormeVex.Purchasing.DirectionToMove.UP && selectedPartOrder > 0) //moving up one line
+                if (direction == CommonLibrary.Purchasing.DirectionToMove.UP && selectedPartOrder > 0) //moving up one line
                 {
                     SwapRows(selectedPartOrder - 1, selectedPartOrder); //not zero-based
                     //swap row selection
                     dgvParts.Rows[selectedPartOrder].Selected = false;
                     dgvParts.Rows[selectedPartOrder - 1].Selected = true;
                 }
-                else if (direction == TormeVex.Purchasing.DirectionToMove.DOWN && selectedPartOrder < dgvParts.RowCount - 1)    //moving down one line
+                else if (direction == CommonLibrary.Purchasing.DirectionToMove.DOWN && selectedPartOrder < dgvParts.RowCount - 1)    //moving down one line
                 {
                     SwapRows(selectedPartOrder, selectedPartOrder + 1);
                     //swap row selection
@@ -285,14 +285,14 @@ namespace ZALDETIA.SchedulerNET
         /// </summary>
         /// <param name="selectedRows">List contains part orders of the selected rows</param>
         /// <param name="direction">enum specifies which direction to move the part</param>
-        private void MoveMultipleRows(List<int> selectedRows, TormeVex.Purchasing.DirectionToMove direction)
+        private void MoveMultipleRows(List<int> selectedRows, CommonLibrary.Purchasing.DirectionToMove direction)
         {
             //sort the selected Part Orders to be sure all rows are ascending order
             selectedRows.Sort();
 
             // This relies on the grid being sorted so that a row's index matches its line number
             // minus one. The selected indexes double as line positions.
-            if (direction == TormeVex.Purchasing.DirectionToMove.UP)
+            if (direction == CommonLibrary.Purchasing.DirectionToMove.UP)
             {
                 int minOrder = selectedRows[0];
                 //if the min part is not at the top, move down the part above the multiple-row-selection
@@ -318,14 +318,14 @@ namespace ZALDETIA.SchedulerNET
                 {
                     if (dgvParts.Rows[i].Selected)
                     {
-                        TormeVex.Purchasing.PurchasedPartsGroup ppgSelected = (TormeVex.Purchasing.PurchasedPartsGroup)dgvParts.Rows[i].Tag;
+                        CommonLibrary.Purchasing.PurchasedPartsGroup ppgSelected = (CommonLibrary.Purchasing.PurchasedPartsGroup)dgvParts.Rows[i].Tag;
                         ChangePartOrder(ppgSelected, selectedOrder + 1);
                         dgvParts["chLineNumber", i].Value = selectedOrder + 1;
                         selectedOrder++;
                     }
                     else
                     {
-                        TormeVex.Purchasing.PurchasedPartsGroup ppgUnselected = (TormeVex.Purchasing.PurchasedPartsGroup)dgvParts.Rows[i].Tag;
+                        CommonLibrary.Purchasing.PurchasedPartsGroup ppgUnselected = (CommonLibrary.Purchasing.PurchasedPartsGroup)dgvParts.Rows[i].Tag;
                         ChangePartOrder(ppgUnselected, unselectedOrder + 1);
                         dgvParts["chLineNumber", i].Value = unselectedOrder + 1;
                         unselectedOrder++;
@@ -358,14 +358,14 @@ namespace ZALDETIA.SchedulerNET
                 {
                     if (dgvParts.Rows[i].Selected)
                     {
-                        TormeVex.Purchasing.PurchasedPartsGroup ppgSelected = (TormeVex.Purchasing.PurchasedPartsGroup)dgvParts.Rows[i].Tag;
+                        CommonLibrary.Purchasing.PurchasedPartsGroup ppgSelected = (CommonLibrary.Purchasing.PurchasedPartsGroup)dgvParts.Rows[i].Tag;
                         ChangePartOrder(ppgSelected, selectedOrder);
                         dgvParts["chLineNumber", i].Value = selectedOrder;
                         selectedOrder--;
                     }
                     else
                     {
-                        TormeVex.Purchasing.PurchasedPartsGroup ppgUnselected = (TormeVex.Purchasing.PurchasedPartsGroup)dgvParts.Rows[i].Tag;
+                        CommonLibrary.Purchasing.PurchasedPartsGroup ppgUnselected = (CommonLibrary.Purchasing.PurchasedPartsGroup)dgvParts.Rows[i].Tag;
                         ChangePartOrder(ppgUnselected, unselectedOrder);
                         dgvParts["chLineNumber", i].Value = unselectedOrder;
                         unselectedOrder--;
@@ -493,14 +493,14 @@ namespace ZALDETIA.SchedulerNET
 
             if (e.ColumnIndex == chPurchaseUOM.Index)
             {
-                TormeVex.Purchasing.PurchasedPartsGroup oPPG =
-                    (TormeVex.Purchasing.PurchasedPartsGroup)dgvParts.CurrentRow.Tag;
+                CommonLibrary.Purchasing.PurchasedPartsGroup oPPG =
+                    (CommonLibrary.Purchasing.PurchasedPartsGroup)dgvParts.CurrentRow.Tag;
 
                 foreach (UnitOfMeasureInfo uomi in m_lUnitsOfMeasure)
                 {
                     // A line that is not yet in the purchase process or has no ID yet is matched
                     // to units by its item master ID. A saved line is matched by its own group ID.
-                    if (((oPPG.Status == TormeVex.Scheduling.PurchasedPartStatusEnum.NOT_YET_IN_PURCHASE_PROCESS || oPPG.PurchasedPartsGroupID == 0) && oPPG.ItemMasterID == uomi.PPGID)
+                    if (((oPPG.Status == CommonLibrary.Scheduling.PurchasedPartStatusEnum.NOT_YET_IN_PURCHASE_PROCESS || oPPG.PurchasedPartsGroupID == 0) && oPPG.ItemMasterID == uomi.PPGID)
                         || oPPG.PurchasedPartsGroupID == uomi.PPGID)
                     {
                         // The filter stays on the first match. With no match, the filter from
@@ -513,7 +513,7 @@ namespace ZALDETIA.SchedulerNET
             }
         }
 
-        void updateDvgParts(TormeVex.Purchasing.PurchasedPartsGroup oPPG)
+        void updateDvgParts(CommonLibrary.Purchasing.PurchasedPartsGroup oPPG)
         {
             UpdatePOControlOnCostLogicChange(oPPG);
 
@@ -556,7 +556,7 @@ namespace ZALDETIA.SchedulerNET
 
                     if (VerifyInput(e.ColumnIndex))
                     {
-                        TormeVex.Purchasing.PurchasedPartsGroup ppgTmp = (TormeVex.Purchasing.PurchasedPartsGroup)dgvParts.CurrentRow.Tag;
+                        CommonLibrary.Purchasing.PurchasedPartsGroup ppgTmp = (CommonLibrary.Purchasing.PurchasedPartsGroup)dgvParts.CurrentRow.Tag;
                         if (e.ColumnIndex == chLineNumber.Index)
                         {
                             ChangePartOrder(ppgTmp, Convert.ToInt32(dgvParts.CurrentCell.EditedFormattedValue));
@@ -577,7 +577,7 @@ namespace ZALDETIA.SchedulerNET
                             if (ppgTmp.PurchasedParts.Count > 1)
                             {
                                 double origTotalQty = ppgTmp.Quantity;
-                                foreach (TormeVex.Purchasing.PurchasedPart purchasedPart in ppgTmp.PurchasedParts)
+                                foreach (CommonLibrary.Purchasing.PurchasedPart purchasedPart in ppgTmp.PurchasedParts)
                                 {
                                     // If the group quantity was 0, this divides by zero and gives
                                     // NaN or infinity for every part.
@@ -663,7 +663,7 @@ namespace ZALDETIA.SchedulerNET
                             // overwritten, so clearing the cell still counts as a user override.
                             if (!string.IsNullOrEmpty(cellValue))
                                 newExpRecDate = Convert.ToDateTime(cellValue);
-                            foreach (TormeVex.Purchasing.PurchasedPart pp in ppgTmp.PurchasedParts)
+                            foreach (CommonLibrary.Purchasing.PurchasedPart pp in ppgTmp.PurchasedParts)
                             {
                                 pp.ExpectedReceiveDate = newExpRecDate;
                                 pp.HasOverwrittenExpectedDate = true;
@@ -780,8 +780,8 @@ namespace ZALDETIA.SchedulerNET
 
                     MessageBox.Show("Valid line numbers are 1-" + Convert.ToString(dgvParts.Rows.Count) + ".",
                         "Invalid line number", MessageBoxButtons.OK, MessageBoxIcon.Hand);
-                    TormeVex.Purchasing.PurchasedPartsGroup oPPG = 
-                        (TormeVex.Purchasing.PurchasedPartsGroup)dgvParts.Rows[dgvParts.CurrentRow.Index].Tag;
+                    CommonLibrary.Purchasing.PurchasedPartsGroup oPPG = 
+                        (CommonLibrary.Purchasing.PurchasedPartsGroup)dgvParts.Rows[dgvParts.CurrentRow.Index].Tag;
                     dgvParts.CurrentCell.Value = oPPG.PartOrder;
                     valid = false;
                 }
@@ -852,7 +852,7 @@ namespace ZALDETIA.SchedulerNET
         {
             // Both the order's list and the grid row tags are checked, because a grid row can
             // refer to a group that is not in the order's list.
-            foreach (TormeVex.Purchasing.PurchasedPartsGroup ppg in m_oPurchaseOrder.PurchasedPartsGroups)
+            foreach (CommonLibrary.Purchasing.PurchasedPartsGroup ppg in m_oPurchaseOrder.PurchasedPartsGroups)
             {
                 if (ppg.Reintegrate)
                 {
@@ -862,8 +862,8 @@ namespace ZALDETIA.SchedulerNET
 
             foreach (DataGridViewRow dr in dgvParts.Rows)
             {
-                if (dr.Tag != null && dr.Tag.GetType() == typeof(TormeVex.Purchasing.PurchasedPartsGroup)
-                    && ((TormeVex.Purchasing.PurchasedPartsGroup)dr.Tag).Reintegrate)
+                if (dr.Tag != null && dr.Tag.GetType() == typeof(CommonLibrary.Purchasing.PurchasedPartsGroup)
+                    && ((CommonLibrary.Purchasing.PurchasedPartsGroup)dr.Tag).Reintegrate)
                 {
                     return true;
                 }
@@ -874,16 +874,16 @@ namespace ZALDETIA.SchedulerNET
 
         private void ResetPartIntegration()
         {
-            foreach (TormeVex.Purchasing.PurchasedPartsGroup ppg in m_oPurchaseOrder.PurchasedPartsGroups)
+            foreach (CommonLibrary.Purchasing.PurchasedPartsGroup ppg in m_oPurchaseOrder.PurchasedPartsGroups)
             {
                 ppg.Reintegrate = false;
             }
 
             foreach (DataGridViewRow dr in dgvParts.Rows)
             {
-                if (dr.Tag != null && dr.Tag.GetType() == typeof(TormeVex.Purchasing.PurchasedPartsGroup))
+                if (dr.Tag != null && dr.Tag.GetType() == typeof(CommonLibrary.Purchasing.PurchasedPartsGroup))
                 {
-                    ((TormeVex.Purchasing.PurchasedPartsGroup)dr.Tag).Reintegrate = false;
+                    ((CommonLibrary.Purchasing.PurchasedPartsGroup)dr.Tag).Reintegrate = false;
                 }
             }
         }
@@ -897,7 +897,7 @@ namespace ZALDETIA.SchedulerNET
                 PopulatePurchasedPartsGroupsToGrid();
             }
             decimal LandedCostTotal = 0;
-            foreach (TormeVex.Purchasing.LandedCost landedCost in m_oPurchaseOrder.LandedCosts)
+            foreach (CommonLibrary.Purchasing.LandedCost landedCost in m_oPurchaseOrder.LandedCosts)
             {
                 LandedCostTotal += landedCost.CalculatedCost;
             }
@@ -910,9 +910,9 @@ namespace ZALDETIA.SchedulerNET
                 m_oPurchaseOrder.ShippingCost = totalLandedCost;
             }
 
-            List<TormeVex.Purchasing.PurchasedPartsGroup> PurchasedPartsGroups = m_oPurchaseOrder.PurchasedPartsGroups;
+            List<CommonLibrary.Purchasing.PurchasedPartsGroup> PurchasedPartsGroups = m_oPurchaseOrder.PurchasedPartsGroups;
             Dictionary<int, bool> itemMasterIdToLotControlled = new Dictionary<int, bool>();
-            foreach (TormeVex.Purchasing.PurchasedPartsGroup ppg in PurchasedPartsGroups)
+            foreach (CommonLibrary.Purchasing.PurchasedPartsGroup ppg in PurchasedPartsGroups)
             {
                 int shipAddressId = 0;
                 if (m_oDA.SchedulerConfiguration.EnableAdvancedLotControl)
@@ -933,7 +933,7 @@ namespace ZALDETIA.SchedulerNET
                     }
                 }
 
-                foreach (TormeVex.Purchasing.PurchaseLot pl in m_oPurchaseOrder.PurchaseLots.FilteredList(ppg.ItemMasterID, ppg.PurchasedPartsGroupID, shipAddressId))
+                foreach (CommonLibrary.Purchasing.PurchaseLot pl in m_oPurchaseOrder.PurchaseLots.FilteredList(ppg.ItemMasterID, ppg.PurchasedPartsGroupID, shipAddressId))
                 {
                     // Each lot gets the line's landed cost in proportion to what it received, in
                     // stocking units. For example, a cost of 100 with quantity 10, factor 2 and 5
@@ -959,7 +959,7 @@ namespace ZALDETIA.SchedulerNET
             CalculateTotalPartCost(); //Must recalculate part totals
         }
 
-        private bool EditPurchasedPartsGroupsVariance(List<TormeVex.Purchasing.PurchasedPartsGroup> PurchasedPartGroups, bool AllowDeletion)
+        private bool EditPurchasedPartsGroupsVariance(List<CommonLibrary.Purchasing.PurchasedPartsGroup> PurchasedPartGroups, bool AllowDeletion)
         {
             bool bOkClick = true;
             // Variance reasons are loaded only once and then reused. Without any reasons, the
@@ -986,10 +986,10 @@ namespace ZALDETIA.SchedulerNET
 
         private void EditSelectedPurchasedPartsGroupsVariance()
         {
-            TormeVex.Purchasing.PurchasedPartsGroup ppgSelected = GetSelectedPartGroup();
+            CommonLibrary.Purchasing.PurchasedPartsGroup ppgSelected = GetSelectedPartGroup();
             if (ppgSelected != null)
             {
-                List<TormeVex.Purchasing.PurchasedPartsGroup> partList = new List<TormeVex.Purchasing.PurchasedPartsGroup>();
+                List<CommonLibrary.Purchasing.PurchasedPartsGroup> partList = new List<CommonLibrary.Purchasing.PurchasedPartsGroup>();
                 partList.Add(ppgSelected);
                 EditPurchasedPartsGroupsVariance(partList, true);
             }

@@ -23,7 +23,7 @@ namespace ZALDETIA.SchedulerNET
         
         private ZALDETIA.ApplicationObject.clsApplicationObject m_clsAppObject = null;
         
-        private TormeVex.Scheduling.FilterList m_Filters = new TormeVex.Scheduling.FilterList(); 
+        private CommonLibrary.Scheduling.FilterList m_Filters = new CommonLibrary.Scheduling.FilterList(); 
 
 
         bool m_bViewWO = false;
@@ -1036,17 +1036,17 @@ namespace ZALDETIA.SchedulerNET
                 // Set Filter options.
                 m_Filters.Clear();
 
-                TormeVex.Scheduling.Filter oFilter = null;
+                CommonLibrary.Scheduling.Filter oFilter = null;
 
                 // Sales Order Number Filter
                 if (ckxSONumber.Checked)
                 {
-                    oFilter = new TormeVex.Scheduling.Filter();
+                    oFilter = new CommonLibrary.Scheduling.Filter();
                     string[] sValue = new string[2];
                     // Both sales order bounds are passed as typed, and either may be empty.
                     sValue[0] = txtSONumber1.Text;
                     sValue[1] = txtSONumber2.Text;
-                    oFilter.Type = TormeVex.Scheduling.FilterType.oSONumber;
+                    oFilter.Type = CommonLibrary.Scheduling.FilterType.oSONumber;
                     oFilter.Value = sValue;
                     m_Filters.Add(oFilter);
                 }
@@ -1077,8 +1077,8 @@ namespace ZALDETIA.SchedulerNET
                         
                     }
 
-                    oFilter = new TormeVex.Scheduling.Filter();
-                    oFilter.Type = TormeVex.Scheduling.FilterType.oShipmentNumber;
+                    oFilter = new CommonLibrary.Scheduling.Filter();
+                    oFilter.Type = CommonLibrary.Scheduling.FilterType.oShipmentNumber;
                     // The trimmed number is written back so the box shows the exact value
                     // searched.
                     txtShipmentNumber.Text = txtShipmentNumber.Text.Trim();
@@ -1089,8 +1089,8 @@ namespace ZALDETIA.SchedulerNET
                 // Ship Date
                 if (ckxShipDate.Checked)
                 {
-                    oFilter = new TormeVex.Scheduling.Filter();
-                    oFilter.Type = TormeVex.Scheduling.FilterType.oScheduledDatesSalesOrderSchedule;
+                    oFilter = new CommonLibrary.Scheduling.Filter();
+                    oFilter.Type = CommonLibrary.Scheduling.FilterType.oScheduledDatesSalesOrderSchedule;
                     DateTime[] dValue = new DateTime[2];
                     // Picker values are passed as they are, including their time of day. Both ends
                     // are passed even if the first is later than the second.
@@ -1103,8 +1103,8 @@ namespace ZALDETIA.SchedulerNET
                 //Customer Number
                 if (ckxCustomerNumber.Checked)
                 {
-                    oFilter = new TormeVex.Scheduling.Filter();
-                    oFilter.Type = TormeVex.Scheduling.FilterType.oCustomer;
+                    oFilter = new CommonLibrary.Scheduling.Filter();
+                    oFilter.Type = CommonLibrary.Scheduling.FilterType.oCustomer;
                     oFilter.Value = txtCustomerNumber.Text;
                     m_Filters.Add(oFilter);
                 }
@@ -1142,7 +1142,7 @@ namespace ZALDETIA.SchedulerNET
             {
                 
 
-                if (TormeVex.ZALDETIABox.Show("Retrieving data without providing search parameters may take some time. Would you like to continue?"
+                if (CommonLibrary.ZALDETIABox.Show("Retrieving data without providing search parameters may take some time. Would you like to continue?"
                     , "Search Validation", MessageBoxButtons.OKCancel) == DialogResult.Cancel)
                 {
                     return;

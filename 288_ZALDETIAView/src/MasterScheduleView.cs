@@ -238,7 +238,7 @@ namespace ZALDETIA.View
         m_BaseSerialization = new BaseSerialization();
       }
       StringBuilder oStringBuilder = new StringBuilder();
-      XmlWriter oXmlTextWriter = XmlWriter.Create(oStringBuilder, TormeVex.XmlSettingHelper.GetSettings());
+      XmlWriter oXmlTextWriter = XmlWriter.Create(oStringBuilder, CommonLibrary.XmlSettingHelper.GetSettings());
 
       oXmlTextWriter.WriteStartElement("masterscheduleviewlist");
 

@@ -338,7 +338,7 @@ namespace ZALDETIA.View
 		public static ViewField ConfiguratorType()
 		{
 			return ViewColumn.FillField(displayName: "Configurator Type", displayFieldName: "ConfiguratorType", dbFieldName: "ConfiguratorType",
-					width: 80, level: ViewFieldType.WorkOrder, dbTable: ViewFieldDBTable.LineItems, dataType: typeof( TormeVex.ConfiguratorTypes ) );
+					width: 80, level: ViewFieldType.WorkOrder, dbTable: ViewFieldDBTable.LineItems, dataType: typeof( CommonLibrary.ConfiguratorTypes ) );
 		}
 
 		/// <summary>

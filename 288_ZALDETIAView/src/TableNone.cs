@@ -98,7 +98,7 @@ namespace ZALDETIA.View
 		public static ViewField ManufacturingStatus()
 		{
 			return ViewColumn.FillField(displayName: "Mfg Status", displayFieldName: "ManufacturingStatus", dbFieldName: "ManufacturingStatus",
-					width: 120, level: ViewFieldType.WorkOrder, dbTable: ViewFieldDBTable.None, dataType: typeof( TormeVex.Scheduling.ScheduledStatus ) );
+					width: 120, level: ViewFieldType.WorkOrder, dbTable: ViewFieldDBTable.None, dataType: typeof( CommonLibrary.Scheduling.ScheduledStatus ) );
 		}
 
 		/// <summary>
@@ -107,7 +107,7 @@ namespace ZALDETIA.View
 		public static ViewField WONum()
 		{
 			return ViewColumn.FillField(displayName: "WO #", displayFieldName: "WorkOrderNumber", dbFieldName: "WorkOrderNumber",
-					width: 120, level: ViewFieldType.WorkOrder, dbTable: ViewFieldDBTable.None, dataType: typeof( TormeVex.Scheduling.WorkOrder ) );
+					width: 120, level: ViewFieldType.WorkOrder, dbTable: ViewFieldDBTable.None, dataType: typeof( CommonLibrary.Scheduling.WorkOrder ) );
 		}
 
 		/// <summary>

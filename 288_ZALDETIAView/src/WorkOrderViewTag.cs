@@ -38,7 +38,7 @@ namespace ZALDETIA.View
 
         if (value != null)
         {
-          m_oWorkOrder = new TormeVex.Scheduling.WorkOrder();
+          m_oWorkOrder = new CommonLibrary.Scheduling.WorkOrder();
           // InnerXml drops the WorkOrder wrapper and passes on only the raw XML that
           // GetChildSerialization inserted.
           m_oWorkOrder.LoadSerialization(value.InnerXml);

@@ -57,7 +57,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
         /// When this is non-null, fax details come from it and missing data files are regenerated
         /// from its XML. When it is null, the values set by UpdateInvoiceInfo are used instead.
         /// </summary>
-        private TormeVex.Invoicing.Invoice m_oCurrentInvoice;
+        private CommonLibrary.Invoicing.Invoice m_oCurrentInvoice;
         private Guid m_invoiceID;
         private string m_sInvoiceNumber;
         private int m_iInvoiceMethod;
@@ -79,7 +79,7 @@ namespace ZALDETIA.SchedulerNET.Invoicing
         #region Constructor, Initializers
 
         public InvoiceReportingLogic(ArrayList allReports, bool returnAllData 
-                                        , SchedulerConfiguration oSchedulerConfiguration, Icon icon, clsApplicationObject clsAppObject, TormeVex.Invoicing.Invoice currentInvoice, BaseDataAccess oDataAccess)
+                                        , SchedulerConfiguration oSchedulerConfiguration, Icon icon, clsApplicationObject clsAppObject, CommonLibrary.Invoicing.Invoice currentInvoice, BaseDataAccess oDataAccess)
         {
             m_oIcon = icon;
             m_oAppObject = clsAppObject;

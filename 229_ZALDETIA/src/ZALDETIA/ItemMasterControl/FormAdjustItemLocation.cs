@@ -591,7 +591,7 @@ namespace ZALDETIA.ItemMasterControl {
 
 					if ((foundRows.Length > 0) && (foundRows[0]["StockQuantity"] != DBNull.Value))
 					{
-						decimal AdjustQTY = decimal.Parse(TormeVex.SQLHelper.MakeSQLStatementSafeNoQuotes(txtNew.Text.Trim()));
+						decimal AdjustQTY = decimal.Parse(CommonLibrary.SQLHelper.MakeSQLStatementSafeNoQuotes(txtNew.Text.Trim()));
 						// The amount is converted to stock units before being compared with the
 						// lot's StockQuantity. For example, 3 entered in a unit with factor 12 is
 						// 36, so a lot holding 30 is refused.
@@ -612,7 +612,7 @@ namespace ZALDETIA.ItemMasterControl {
 
 		private void SaveNewQuantity()
 		{
-			double adjustBy = double.Parse(TormeVex.SQLHelper.MakeSQLStatementSafeNoQuotes(txtNew.Text.Trim()));
+			double adjustBy = double.Parse(CommonLibrary.SQLHelper.MakeSQLStatementSafeNoQuotes(txtNew.Text.Trim()));
 
 			if (this.cboUnits.DataSource != null)
 			{

@@ -221,7 +221,7 @@ namespace ZALDETIA.ItemMasterControl
 
         }
 
-        private FormEditPurchaseOrder OnDisplayPurchaseOrder(TormeVex.Purchasing.DisplayPurchaseOrderEventInfo purchaseOrderInfo)
+        private FormEditPurchaseOrder OnDisplayPurchaseOrder(CommonLibrary.Purchasing.DisplayPurchaseOrderEventInfo purchaseOrderInfo)
         {
             if (DisplayPurchaseOrder != null)
                 return DisplayPurchaseOrder(purchaseOrderInfo);
