@@ -2047,7 +2047,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                     if (m_oShipment.InternalShipmentStatus == InternalShipmentStatus.NotInternal
                                         && m_oShipment.ShipDate != DateTime.MinValue && m_oConfig.SendShipDateCommunication) //add for internal and empty shipdate
                                     {
-                                        WorkOrderList workOrdersWithChangedShipDate = m_oDataAccess.GetWorkOrdersWithChangedShipDate(tmpWOList, m_oShipment.ShipDate, ShipDateCheckTypes.ShipmentShipDate);
+                                        WorkOrderList workOrdersWithChangedShipDate = m_oDataAccess.GetWorkOrdersWithChangedShipDate(tmpWOList, m_oShipment.ShipDate, ShipDateCheckTypes.Shipment);
                                         if (workOrdersWithChangedShipDate.Count > 0)
                                         {
                                             FormChangeShipDate dlg = new FormChangeShipDate(true);

@@ -302,7 +302,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
                         // The data layer returns the subset of these orders whose ship date
                         // differs from the new one. If that subset is empty, nothing is queued.
-                        WorkOrderList woWithChangedShipDate = m_oDataAccess.GetWorkOrdersWithChangedShipDate(workOrders, m_oShipment.ShipDate, ShipDateCheckTypes.ShipmentShipDate);
+                        WorkOrderList woWithChangedShipDate = m_oDataAccess.GetWorkOrdersWithChangedShipDate(workOrders, m_oShipment.ShipDate, ShipDateCheckTypes.SHIPDATE_ArrayList_WOObject);
 
 
                         if (woWithChangedShipDate.Count > 0)

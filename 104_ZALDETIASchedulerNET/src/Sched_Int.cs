@@ -152,6 +152,9 @@ namespace ZALDETIA.SchedulerNET
         WorkOrder = 0,
         Assembly = 1,
         Part = 2,
+        None = WorkOrder,
+        Assemblies = Assembly,
+        Parts = Part,
     }
 
     public enum ExceptionTypes
@@ -395,6 +398,10 @@ namespace ZALDETIA.SchedulerNET
         adSPEPrintForm = ScanPrintLabel,
         ScanRework = ScanReworkOrder,
         RETURNED_UNIT_SCAN_MASK = ScanReceiveReturns,
+        FORECASTING = InventoryForecasting,
+        Forecasting = InventoryForecasting,
+        Journal = ScanFilterJournal,
+        LoadShipment = ScanWorkOrderInShippment,
     }
 
     public enum ScheduleControlSource
@@ -491,6 +498,12 @@ namespace ZALDETIA.SchedulerNET
         PackingSlipReport = PackingSlip,
         AutoGenerateInterCompanyPurchaseOrders = 50,
         ViewOrders = ManageOrder,
+        itmciReport = InventoryCountReport,
+        InventoryTransactionsReport = InventoryJournal,
+        LabelByContainerSequence = ContainerLabel,
+        ContainerAndMaterialInternal = InternalContainer,
+        ContainerAndMaterialExternal = ExternalContainer,
+        MultipleInventoryAdjustments = InventoryAdjustment,
     }
 
     /// <summary>
@@ -563,6 +576,8 @@ namespace ZALDETIA.SchedulerNET
         WorkOrderPlanShipDate = 0,
         ShipmentShipDate = 1,
         ShippedDate,
+        Shipment = ShipmentShipDate,
+        SHIPDATE_ArrayList_WOObject = ShipmentShipDate,
     }
     #endregion
 }

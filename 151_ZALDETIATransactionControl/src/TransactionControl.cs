@@ -834,7 +834,7 @@ namespace ZALDETIA.TransactionControl
         private JournalPreferences LoadPreference()
         {
             JournalPreferences oJournalPreferences = new JournalPreferences();
-            ScanPreferencesList oScanPreferences = m_oDataAccess.LoadPreferencesScanning(ScanPreferencesEnum.ScanFilterJournal, m_oConfig.ApplicationPath);
+            ScanPreferencesList oScanPreferences = m_oDataAccess.LoadPreferencesScanning(ScanPreferencesEnum.Journal, m_oConfig.ApplicationPath);
             ScanPreferences oPref;
             string[] intList;
             // A malformed stored value (a bad int, date or enum) ends reading at that point.
@@ -903,7 +903,7 @@ namespace ZALDETIA.TransactionControl
         private void SavePreferences()
         {
             ScanPreferencesList oScanPreferences = new ScanPreferencesList();
-            oScanPreferences.ScanPreferencesEnum = ScanPreferencesEnum.ScanFilterJournal;
+            oScanPreferences.ScanPreferencesEnum = ScanPreferencesEnum.Journal;
             string value = string.Empty;
             bool bFirstValue = false;
             // The doc types are written as a comma-separated list of ints, for example "-1" or
@@ -1213,7 +1213,7 @@ namespace ZALDETIA.TransactionControl
                 sw.Flush();
                 sw.Close();
 
-                SchedulerActiveReportTypes enumTemp = SchedulerActiveReportTypes.InventoryJournal;
+                SchedulerActiveReportTypes enumTemp = SchedulerActiveReportTypes.InventoryTransactionsReport;
                 ArrayList oAvailableReports = m_oDataAccess.GetAllScheduleActiveReports(true, oClsAppObj.User, enumTemp);
                 Reporting Reports = new Reporting(m_oDataAccess, path, oClsAppObj.User);
                 ReportChooser ReportForm = new ReportChooser(oAvailableReports);

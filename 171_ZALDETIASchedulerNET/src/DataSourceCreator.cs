@@ -40,7 +40,7 @@ namespace ZALDETIA.SchedulerNET
 			if (m_oDefinition == null)
 			{
 				m_oDefinition = new DataDefinition();
-				m_oDefinition.RecordPattern = DataDefinitionRecordPattern.WorkOrder;
+				m_oDefinition.RecordPattern = DataDefinitionRecordPattern.None;
 			}
 		}
 
@@ -52,16 +52,16 @@ namespace ZALDETIA.SchedulerNET
 			using (XmlTextWriter writer = new XmlTextWriter(sw))
 			{
 			writer.Formatting = Formatting.Indented;
-			if (m_oDefinition.RecordPattern == DataDefinitionRecordPattern.WorkOrder)
+			if (m_oDefinition.RecordPattern == DataDefinitionRecordPattern.None)
 			{
 				GenerateWorkOrderDataSource(writer);
 			}
-			else if (m_oDefinition.RecordPattern == DataDefinitionRecordPattern.Assembly)
+			else if (m_oDefinition.RecordPattern == DataDefinitionRecordPattern.Assemblies)
 			{
 				WorkOrderList assemblyWorkOrders = BreakWorkOrdersIntoAssemblies();
 				GenerateAssemblyDataSource(assemblyWorkOrders, writer);
 			}
-			else if (m_oDefinition.RecordPattern == DataDefinitionRecordPattern.Part)
+			else if (m_oDefinition.RecordPattern == DataDefinitionRecordPattern.Parts)
 			{
 				WorkOrderList partWorkOrders = BreakWorkOrdersIntoParts();
 				GeneratePartDataSource(partWorkOrders, writer);

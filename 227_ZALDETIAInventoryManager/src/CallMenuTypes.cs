@@ -11,6 +11,7 @@ namespace ZALDETIA.InventoryManager
         InventoryTransfer,
         Container,
         SearchItemRequireLocation,
-        FormInventoryCount
+        FormInventoryCount,
+        SelectFromInventory = Container
 	}
 }

@@ -148,9 +148,9 @@ namespace InventoryCountUI
 			{
 				ArrayList alReports = new ArrayList();
 				bool bFound = false;
-				alReports = this.m_oDataAccess.GetAllScheduleActiveReports( true, this.m_oDataAccess.User, SchedulerActiveReportTypes.InventoryCountReport );
+				alReports = this.m_oDataAccess.GetAllScheduleActiveReports( true, this.m_oDataAccess.User, SchedulerActiveReportTypes.itmciReport );
 
-				ViewReporting.GetReportAndSubReports( alReports, ref bFound, SchedulerActiveReportTypes.InventoryCountReport );
+				ViewReporting.GetReportAndSubReports( alReports, ref bFound, SchedulerActiveReportTypes.itmciReport );
 
 				if( bFound )
 				{

@@ -332,24 +332,24 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 
 			switch(m_oConfig.ScanAssemblyToShipmentLoadChildAssembliesVisibility)
 			{
-				case ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.Locked:
+				case ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.AlwaysUncheckable:
 					cbLoadChildAssemblies.Visible = true;
 					cbLoadChildAssemblies.Enabled = false;
 					break;
-				case ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.Visible:
+				case ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.SelectedCheckable:
 					cbLoadChildAssemblies.Visible = true;
 					cbLoadChildAssemblies.Enabled = true;
 					break;
-				case ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.Hidden:
+				case ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.AlwaysHidden:
 					cbLoadChildAssemblies.Visible = false;
 					break;
 			}
 			switch(m_oConfig.ScanAssemblyToShipmentLoadChildDefault)
 			{
-				case ScanAssemblyToShipmentLoadChildDefaultValues.Checked:
+				case ScanAssemblyToShipmentLoadChildDefaultValues.LoadChildren:
 					cbLoadChildAssemblies.CheckState = CheckState.Checked;
 					break;
-				case ScanAssemblyToShipmentLoadChildDefaultValues.Unchecked:
+				case ScanAssemblyToShipmentLoadChildDefaultValues.DoNotLoadChildren:
 					cbLoadChildAssemblies.CheckState = CheckState.Unchecked;
 					break;
 			}
@@ -651,7 +651,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 		private void SavePreferences()
 		{
 			ScanPreferencesList prefList = new ScanPreferencesList();
-			prefList.ScanPreferencesEnum = ScanPreferencesEnum.ScanWorkOrderInShippment;
+			prefList.ScanPreferencesEnum = ScanPreferencesEnum.LoadShipment;
 			//---------------------------------
 			ScanPreferences pref  = new ScanPreferences();
 			pref.Name = lblShipmentNumber.Text;
@@ -668,7 +668,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 		private void LoadPreferences()
 		{
 			ScanPreferencesList prefList;
-			prefList = m_oDA.LoadPreferencesScanning(ScanPreferencesEnum.ScanWorkOrderInShippment);
+			prefList = m_oDA.LoadPreferencesScanning(ScanPreferencesEnum.LoadShipment);
 			// Any failure while restoring preferences is ignored, so the form still opens with no
 			// shipment chosen.
 			try
@@ -1129,7 +1129,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 			{
 				// The child-assembly checkbox appears only for assembly sequence scans with
 				// details shown, and never when configured as always hidden.
-				if( m_oConfig.ScanAssemblyToShipmentLoadChildAssembliesVisibility != ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.Hidden )
+				if( m_oConfig.ScanAssemblyToShipmentLoadChildAssembliesVisibility != ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues.AlwaysHidden )
 				{
 					cbLoadChildAssemblies.Visible = true;
 				}

@@ -20,6 +20,8 @@ namespace ZALDETIA.SchedulerNET
 		/// </summary>
 		Checked = 0,
 		Unchecked = 1,
+		LoadChildren = Checked,
+		DoNotLoadChildren = Unchecked,
 	}
 
 	public enum ScanAssemblyToShipmentLoadChildAssembliesVisibilityValues : int
@@ -27,6 +29,9 @@ namespace ZALDETIA.SchedulerNET
 		Visible = 0,
 		Locked = 1,
 		Hidden = 2,
+		SelectedCheckable = Visible,
+		AlwaysUncheckable = Locked,
+		AlwaysHidden = Hidden,
 	}
 		
 }

@@ -1299,7 +1299,7 @@ namespace ZALDETIA.InventoryManager
         {
             this.Cursor = Cursors.WaitCursor;
 
-            using (FormSearch formSearch = new FormSearch(m_oDataAccess, CallMenuTypes.Container, string.Empty, string.Empty, m_oCurrentContainer.ContainerID))
+            using (FormSearch formSearch = new FormSearch(m_oDataAccess, CallMenuTypes.SelectFromInventory, string.Empty, string.Empty, m_oCurrentContainer.ContainerID))
             {
                 this.Cursor = Cursors.Default;
                 if (formSearch.ShowDialog(this) == DialogResult.OK)
@@ -2202,7 +2202,7 @@ namespace ZALDETIA.InventoryManager
                 }
 
                 var userName = this.GetUserOrCreateNewUserWithNameAndMachineID();
-                ArrayList alReport = m_oDataAccess.GetReports(SchedulerActiveReportTypes.ContainerLabel, userName);
+                ArrayList alReport = m_oDataAccess.GetReports(SchedulerActiveReportTypes.LabelByContainerSequence, userName);
                 var newReport = new TransactionControl.Reporting(m_oDataAccess, fileName, userName);
                 using (ReportChooser newForm = new ReportChooser(alReport))
                 {
@@ -2287,7 +2287,7 @@ namespace ZALDETIA.InventoryManager
                 // The Internal flag selects the report family. The user's reports are listed
                 // first, then the defaults.
                 var rpt = this.m_oCurrentContainer.Internal == true ?
-                    SchedulerActiveReportTypes.InternalContainer : SchedulerActiveReportTypes.ExternalContainer;
+                    SchedulerActiveReportTypes.ContainerAndMaterialInternal : SchedulerActiveReportTypes.ContainerAndMaterialExternal;
                 alReport.AddRange(m_oDataAccess.GetReports(rpt, user));
                 alReport.AddRange(m_oDataAccess.GetDefaultReports(rpt, user));
 

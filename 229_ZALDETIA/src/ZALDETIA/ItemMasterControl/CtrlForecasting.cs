@@ -93,7 +93,7 @@ namespace ZALDETIA.ItemMasterControl
         private void LoadPreferences(ScanPreferencesList preferences)
         {
             // Preferences saved for another screen are ignored, as are unknown names.
-            if (preferences != null && preferences.Count > 0 && preferences.ScanPreferencesEnum == ScanPreferencesEnum.InventoryForecasting)
+            if (preferences != null && preferences.Count > 0 && preferences.ScanPreferencesEnum == ScanPreferencesEnum.Forecasting)
             {
                 foreach (ScanPreferences sp in preferences)
                 {
@@ -121,7 +121,7 @@ namespace ZALDETIA.ItemMasterControl
         /// </summary>
         public ScanPreferencesList GetCurrentPreferences()
         {
-            ScanPreferencesList list = new ScanPreferencesList() {ScanPreferencesEnum = ScanPreferencesEnum.InventoryForecasting};
+            ScanPreferencesList list = new ScanPreferencesList() {ScanPreferencesEnum = ScanPreferencesEnum.Forecasting};
 
             //splitter
             ScanPreferences pref = new ScanPreferences();

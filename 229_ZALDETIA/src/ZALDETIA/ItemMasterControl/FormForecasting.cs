@@ -75,7 +75,7 @@ namespace ZALDETIA.ItemMasterControl
                     _preferences = new ScanPreferencesList();
                     // The new list is tagged FORECASTING so that LoadPreferences will accept it
                     // next time.
-                    _preferences.ScanPreferencesEnum = ScanPreferencesEnum.InventoryForecasting;
+                    _preferences.ScanPreferencesEnum = ScanPreferencesEnum.FORECASTING;
                 }
 
                 ScanPreferences oFormHeightPref = new ScanPreferences();
@@ -112,14 +112,14 @@ namespace ZALDETIA.ItemMasterControl
         {
             if (m_oDA != null)
             {
-                _preferences = m_oDA.LoadPreferencesScanning(ScanPreferencesEnum.InventoryForecasting);
+                _preferences = m_oDA.LoadPreferencesScanning(ScanPreferencesEnum.FORECASTING);
             }
 
             // A list of any other preference kind is ignored, so the designer's size and position
             // stay in effect.
             if (_preferences != null && 
                 _preferences.Count > 0 && 
-                _preferences.ScanPreferencesEnum == ScanPreferencesEnum.InventoryForecasting)
+                _preferences.ScanPreferencesEnum == ScanPreferencesEnum.FORECASTING)
             {
                 foreach (ScanPreferences pref in _preferences)
                 {

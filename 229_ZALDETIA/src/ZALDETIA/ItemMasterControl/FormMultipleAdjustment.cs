@@ -1054,7 +1054,7 @@ namespace ZALDETIA.ItemMasterControl
                 // Otherwise, create a new User.
                 clsUser oUser = GetUserOrCreateNewUserWithNameAndMachineID();
 
-                SchedulerActiveReportTypes type = SchedulerActiveReportTypes.InventoryAdjustment;
+                SchedulerActiveReportTypes type = SchedulerActiveReportTypes.MultipleInventoryAdjustments;
                 ArrayList arrReports = this.m_oDataAccess.GetAllScheduleActiveReports(true, oUser, type);
 
                 TransactionControl.Reporting oReport = new TransactionControl.Reporting(this.m_oDataAccess, xmlPath, oUser);
