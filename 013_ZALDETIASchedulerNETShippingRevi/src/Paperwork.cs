@@ -454,7 +454,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 oCI.ShippingZip = woO.ShipZip;
                 oCI.ShippingPhone = woO.ShipPhone;
                 oCI.ShippingFax = woO.ShipFax;
-                oCI.ShippingIntegrationID = woO.ShippingIntegrationID;
+                oCI.ShippingIntegrationID = woO.ShipIntegrationID;
                 oCI.ShippingBranch = woO.ShippingBranch;
                 oCI.ShippingZone = woO.ShippingZone;
                 oCI.ShippingZone2 = woO.ShippingZone2;
@@ -503,7 +503,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 oCI.ShippingZip = woO.ShipZip;
                 oCI.ShippingPhone = woO.ShipPhone;
                 oCI.ShippingFax = woO.ShipFax;
-                oCI.ShippingIntegrationID = woO.ShippingIntegrationID;
+                oCI.ShippingIntegrationID = woO.ShipIntegrationID;
                 oCI.ShippingBranch = woO.ShippingBranch;
                 oCI.ShippingZone = woO.ShippingZone;
                 oCI.ShippingZone2 = woO.ShippingZone2;

@@ -144,6 +144,8 @@ namespace TormeVex.Scheduling
         public string ShippingPhone { get; set; } = string.Empty;
         public string ShippingFax { get; set; } = string.Empty;
         public string ShippingIntegrationID { get; set; } = string.Empty;
+        /// <summary>013's paperwork reads the ship-to integration ID under this name.</summary>
+        public string ShipIntegrationID => ShippingIntegrationID;
         public string ClientIntegrationID { get; set; } = string.Empty;
         public int ShipmentNumber { get; set; }
         public string ShippingBranch { get; set; } = string.Empty;
