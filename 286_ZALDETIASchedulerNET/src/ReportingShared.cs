@@ -672,7 +672,7 @@ namespace ZALDETIA.SchedulerNET
 				DataTable receivingBranch = null;
 				if (shipment.ReceivingBranchID != 0)
 				{
-					receivingBranch = BaseDataAccess.GetBranch(shipment.ReceivingBranchID.ToString());
+					receivingBranch = BaseDataAccess.GetBranch(shipment.ReceivingBranchID);
 				}
 				//Replace the shipto fields with the receiving branch info
 				if (receivingBranch != null && receivingBranch.Rows.Count > 0)
