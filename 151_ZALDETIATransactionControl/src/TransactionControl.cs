@@ -1214,7 +1214,7 @@ namespace ZALDETIA.TransactionControl
                 sw.Close();
 
                 SchedulerActiveReportTypes enumTemp = SchedulerActiveReportTypes.InventoryTransactionsReport;
-                ArrayList oAvailableReports = m_oDataAccess.GetAllScheduleActiveReports(true, oClsAppObj.User, enumTemp);
+                ArrayList oAvailableReports = m_oDataAccess.GetReports(enumTemp, oClsAppObj.User);
                 Reporting Reports = new Reporting(m_oDataAccess, path, oClsAppObj.User);
                 ReportChooser ReportForm = new ReportChooser(oAvailableReports);
                 ReportForm.PrintReports += new ReportChooser.OnPrintReportsHandler(Reports.PrintReports);

@@ -117,10 +117,10 @@ namespace ZALDETIA.SchedulerNET
             return terms;
         }
 
-        /// <summary>The reports of the type the user may run.</summary>
+        /// <summary>The reports of the type the user may run, with their definitions: the callers print or view what they pick.</summary>
         public virtual ArrayList GetReports(SchedulerActiveReportTypes Type, clsUser User)
         {
-            return GetAllScheduleActiveReports(false, User, Type);
+            return GetAllScheduleActiveReports(true, User, Type);
         }
 
         /// <summary>The currencies by ID; DefaultCurrencyID takes the one flagged as default.</summary>

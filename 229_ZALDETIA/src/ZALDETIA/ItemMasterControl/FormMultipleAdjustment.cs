@@ -1055,7 +1055,7 @@ namespace ZALDETIA.ItemMasterControl
                 clsUser oUser = GetUserOrCreateNewUserWithNameAndMachineID();
 
                 SchedulerActiveReportTypes type = SchedulerActiveReportTypes.MultipleInventoryAdjustments;
-                ArrayList arrReports = this.m_oDataAccess.GetAllScheduleActiveReports(true, oUser, type);
+                ArrayList arrReports = this.m_oDataAccess.GetReports(type, oUser);
 
                 TransactionControl.Reporting oReport = new TransactionControl.Reporting(this.m_oDataAccess, xmlPath, oUser);
                 ReportChooser oChooser = new ReportChooser(arrReports);
