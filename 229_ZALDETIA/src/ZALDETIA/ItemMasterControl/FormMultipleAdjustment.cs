@@ -1054,8 +1054,8 @@ namespace ZALDETIA.ItemMasterControl
                 // Otherwise, create a new User.
                 clsUser oUser = GetUserOrCreateNewUserWithNameAndMachineID();
 
-                SchedulerActiveReportTypes type = SchedulerActiveReportTypes.InventoryAdjustment;
-                ArrayList arrReports = this.m_oDataAccess.GetAllScheduleActiveReports(true, oUser, type);
+                SchedulerActiveReportTypes type = SchedulerActiveReportTypes.MultipleInventoryAdjustments;
+                ArrayList arrReports = this.m_oDataAccess.GetReports(type, oUser);
 
                 TransactionControl.Reporting oReport = new TransactionControl.Reporting(this.m_oDataAccess, xmlPath, oUser);
                 ReportChooser oChooser = new ReportChooser(arrReports);
