@@ -696,6 +696,18 @@ namespace TormeVex
         MySQL,
         Microsoft = OleDb,
         Sqlite = SQLite,
+        // 140's data access pieces' names of the same providers.
+        MSAccess = OleDb,
+        MDB = OleDb,
+        OLEDB = OleDb,
+        SqLite = SQLite,
+        SQLiteServer = SQLite,
+        SqlCe = SQLCE,
+        SqlServerCe = SQLCE,
+        SqlServerCE = SQLCE,
+        MSSQL = SqlServer,
+        MsSqlServer = SqlServer,
+        MySql = MySQL,
     }
 
     public enum DealerClientType

@@ -774,7 +774,7 @@ namespace WeltaRia.Data
 
                     // This must come after the ORDER BY text, because SQLite requires LIMIT to be
                     // the last clause.
-                    if (!RemoteMode && ProviderType.Value == DataProviderType.SQLite)
+                    if (!RemoteMode && ProviderType.Value == DataProviderType.SQLiteServer)
                         sql += " LIMIT 1";
 
                     // @EffectiveDate is only referenced by SQL from Schema2 on. For older schemas

@@ -255,7 +255,7 @@ namespace WeltaRia.Data
         // With no provider type, or with Access, the question id is sent as a Guid. Otherwise it
         // is sent as a 38-character fixed string, the length of a Guid's ToString() "D" form with
         // braces is 38, so the "D" form of 36 characters is padded.
-        if (!LocalDataProviderType.HasValue || LocalDataProviderType.Value == DataProviderType.OleDb)
+        if (!LocalDataProviderType.HasValue || LocalDataProviderType.Value == DataProviderType.MSAccess)
         {      // override for Jet
           paramQuestionID.DbType = DbType.Guid;
           paramQuestionID.Value = Question.QuestionID;

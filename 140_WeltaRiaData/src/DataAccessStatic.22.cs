@@ -109,7 +109,7 @@ namespace WeltaRia.Data
 					// SQL Server Compact gets one statement per command, so the two selects run
 					// separately on the same command. Other providers send them as one batch and
 					// read the second result set.
-					if (localDataProviderType != null && localDataProviderType.GetValueOrDefault() == DataProviderType.SQLCE)
+					if (localDataProviderType != null && localDataProviderType.GetValueOrDefault() == DataProviderType.SqlServerCE)
 					{
 						cmd.CommandText = sqlOffsets.ToString();
 						using (IDataReader reader = cmd.ExecuteReader())

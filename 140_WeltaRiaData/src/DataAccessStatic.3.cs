@@ -9,6 +9,7 @@ using WeltaRia;
 using System.Text;
 using Microsoft.SqlServer.Server;
 using System.IO;
+using LogPKCacheOptions = WeltaRia.PKCacheLogLevels;
 
 
 namespace WeltaRia.Data
@@ -108,7 +109,7 @@ namespace WeltaRia.Data
                 {
                     // LogPKCacheUsage is a flag set, so each kind of event is switched on by its
                     // own bit.
-                    if ((config.LogPKCacheUsage & PKCacheLogLevels.PKCacheHit) == PKCacheLogLevels.PKCacheHit)
+                    if ((config.LogPKCacheUsage & LogPKCacheOptions.PKCacheHit) == LogPKCacheOptions.PKCacheHit)
                     {
                         string assemblyString;
 
@@ -133,7 +134,7 @@ namespace WeltaRia.Data
                 }
                 else
                 {
-                    if ((config.LogPKCacheUsage & PKCacheLogLevels.PKCacheMiss) == PKCacheLogLevels.PKCacheMiss)
+                    if ((config.LogPKCacheUsage & LogPKCacheOptions.PKCacheMiss) == LogPKCacheOptions.PKCacheMiss)
                     {
                         // The exclusion list only filters misses, never hits. It must be non-null
                         // whenever miss logging is on.
@@ -159,7 +160,7 @@ namespace WeltaRia.Data
 
         internal static void LogPKCacheClassAdd(PKDLLTypes dllType, string dllID, object cachedObj, ParadigmPlusAppConfig config, int brandID, Int32 mruNumber = -1)
         {
-            if ((config.LogPKCacheUsage & PKCacheLogLevels.ClassesAddedToTheCache) == PKCacheLogLevels.ClassesAddedToTheCache)
+            if ((config.LogPKCacheUsage & LogPKCacheOptions.ClassesAddedToTheCache) == LogPKCacheOptions.ClassesAddedToTheCache)
             {
                 string assemblyString;
 

@@ -60,7 +60,7 @@ namespace WeltaRia.Data
 
             // SQL CE gets flat joins without NOLOCK hints. The other providers use the nested join
             // form, with hints only in remote mode.
-            if (LocalDataProviderType != null && LocalDataProviderType.Value == DataProviderType.SQLCE)
+            if (LocalDataProviderType != null && LocalDataProviderType.Value == DataProviderType.SqlCe)
             {
                 s += "GrillePattern " +
                     "INNER JOIN GrillePatternToQuestion ON GrillePattern.GPI = GrillePatternToQuestion.GPI " +

@@ -73,7 +73,7 @@ namespace WeltaRia.Data
             sTemp = sTemp + " FROM ";
             // SQLite gets flat inner joins and no table hints. The other provider gets nested
             // joins, and NOLOCK only in remote mode.
-            if (LocalDataProviderType.HasValue && LocalDataProviderType == DataProviderType.SQLite)
+            if (LocalDataProviderType.HasValue && LocalDataProviderType == DataProviderType.Sqlite)
             {
                 sTemp = sTemp + "GrilleApp " +
                         "INNER JOIN GrilleAppToQuestion ON GrilleApp.GAI = GrilleAppToQuestion.GAI " +

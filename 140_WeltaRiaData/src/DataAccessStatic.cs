@@ -35,9 +35,9 @@ namespace WeltaRia.Data
     {
       if (File.Exists(basePath + @"\Inject.dat"))
       {
-        return PKDataMethods.PKGeneratedQAMethod;
+        return PKDataMethods.Injected;
       }
-      return PKDataMethods.PKDLLDataMethod;
+      return PKDataMethods.Database;
     }
 
     /// <summary>

@@ -794,7 +794,7 @@ namespace WeltaRia.Data
 
             sSQL += FieldName + " FROM " + TableName + " WHERE " + FilterField + " = " + Criteria;
 
-            if (m_ProviderType == DataProviderType.SQLCE)
+            if (m_ProviderType == DataProviderType.SqlServerCe)
             {
                 sSQL += " LIMIT 1";
             }

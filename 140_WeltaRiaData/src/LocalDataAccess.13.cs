@@ -15,6 +15,7 @@ using RaptorDB;
 using System.IO;
 using System.Threading;
 using TormeVex.TerminalServer;
+using SharedDatabases = TormeVex.SharedDatabasesForTerminalServices;
 
 namespace WeltaRia.Data
 {
@@ -35,7 +36,7 @@ namespace WeltaRia.Data
             #region Statement
 
             string sSQL = null;
-            if (m_ProviderType == DataProviderType.SQLCE)
+            if (m_ProviderType == DataProviderType.SqlCe)
             {
                 // The ORDER BY scores each row by how many of the five keys it matches exactly
                 // instead of by NULL wildcard. For example, a row with Series and Shape set scores
@@ -207,7 +208,7 @@ namespace WeltaRia.Data
                     // cache files separately.
                     if (TerminalServer.IsTerminalSession())
                     {
-                        if ((m_oAppConfig.SharedDatabasesForTerminalServices & SharedDatabasesForTerminalServices.NFRCGroups) == SharedDatabasesForTerminalServices.NFRCGroups)
+                        if ((m_oAppConfig.SharedDatabasesForTerminalServices & SharedDatabases.NFRCGroups) == SharedDatabases.NFRCGroups)
                             bUseNfrcDiskCache = true;
                         else
                             bUseNfrcDiskCache = false;
@@ -734,7 +735,7 @@ namespace WeltaRia.Data
                 // neither, so only the first row read is used.
                 if (m_ProviderType == DataProviderType.OleDb) oBuilder.Append("TOP 1 ");
                 oBuilder.Append("* FROM WindowDimensionGroups");
-                if (m_ProviderType == DataProviderType.SQLCE) oBuilder.Append(" LIMIT 1");
+                if (m_ProviderType == DataProviderType.SqlCe) oBuilder.Append(" LIMIT 1");
                 using (IDbCommand oCommand = DBFactory.GetCommand(m_ProviderType, oBuilder.ToString(), pplusConn))
                 {
                     try
@@ -788,7 +789,7 @@ namespace WeltaRia.Data
                 oBuilder.Append("SELECT ");
                 if (m_ProviderType == DataProviderType.OleDb) oBuilder.Append("TOP 1 ");
                 oBuilder.Append("* FROM WrappingQAGroups");
-                if (m_ProviderType == DataProviderType.SQLCE) oBuilder.Append(" LIMIT 1");
+                if (m_ProviderType == DataProviderType.SqlCe) oBuilder.Append(" LIMIT 1");
                 using (IDbCommand oCommand = DBFactory.GetCommand(m_ProviderType, oBuilder.ToString(), pplusConn))
                 {
                     try

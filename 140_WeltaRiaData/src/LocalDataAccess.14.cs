@@ -10,6 +10,7 @@ using System.Xml.Serialization;
 using TormeVex;
 using TormeVex.NameValue;
 using ZALDETIA.LocalDataAccess;
+using EPPlusSchemaVersionNumber = WeltaRia.DBSchemaVersions;
 
 namespace WeltaRia.Data {
   /// <summary>
@@ -63,7 +64,7 @@ namespace WeltaRia.Data {
         if (!isMySQL)
           sbCommand.Append("TOP 1 ");
         sbCommand.Append("D.ID, D.Name");
-        if (m_eCurrentSchemaVersion >= DBSchemaVersions.v2_17_4)
+        if (m_eCurrentSchemaVersion >= EPPlusSchemaVersionNumber.v2_17_4)
           sbCommand.Append(",D.GlassObject");
         sbCommand.AppendLine();
         sbCommand.Append("FROM ");
@@ -96,7 +97,7 @@ namespace WeltaRia.Data {
         // The group condition ends in AND, so it must stay ahead of the count condition that
         // completes the clause.
         sbCommand.Append("WHERE ");
-        if (m_eCurrentSchemaVersion >= DBSchemaVersions.v2_8)
+        if (m_eCurrentSchemaVersion >= EPPlusSchemaVersionNumber.v2_8)
           sbCommand.AppendLine("D.GroupID = " + window.EntryDoorGroupID.ToString() + " AND ");
 
         // This makes the match exact. A definition qualifies only if its total number of answer
@@ -116,7 +117,7 @@ namespace WeltaRia.Data {
               definition.Name = oReader["Name"].ToString();
               // The GlassObject column is read only from this schema onward; a NULL value is read
               // as false.
-              if (m_eCurrentSchemaVersion >= DBSchemaVersions.v2_17_4)
+              if (m_eCurrentSchemaVersion >= EPPlusSchemaVersionNumber.v2_17_4)
                 if (oReader["GlassObject"] != System.DBNull.Value)
                   definition.GlassObject = bool.Parse(oReader["GlassObject"].ToString());
                 else
@@ -146,7 +147,7 @@ namespace WeltaRia.Data {
     /// queried.
     /// </summary>
     public EntryDoorGlassDefinitionList GetEntryDoorGlassDefinitions(Guid QuestionID, List<Guid> AnswerIDs, int GroupID) {
-      if (Guid.Empty.Equals(QuestionID) || AnswerIDs == null || m_eCurrentSchemaVersion < DBSchemaVersions.v2_4)
+      if (Guid.Empty.Equals(QuestionID) || AnswerIDs == null || m_eCurrentSchemaVersion < EPPlusSchemaVersionNumber.v2_4)
         return null;
 
       // Question ID text followed by the group number; the obsolete overload passes group 0.
@@ -198,7 +199,7 @@ namespace WeltaRia.Data {
       sbCommand.AppendLine("FROM   EntryDoorGlassDefinitionToAnswer GDTA ");
       sbCommand.AppendLine("       INNER JOIN EntryDoorGlassDefinitions GD ON GDTA.GlassDefinitionID = GD.ID ");
       sbCommand.Append("WHERE  GDTA.QuestionID = ").AppendLine(DBFactory.GetGuidSyntax(m_ProviderType, QuestionID));
-      if (m_eCurrentSchemaVersion >= DBSchemaVersions.v2_8)
+      if (m_eCurrentSchemaVersion >= EPPlusSchemaVersionNumber.v2_8)
         sbCommand.AppendLine("       AND GD.GroupID = " + GroupID.ToString());
       sbCommand.AppendLine("       AND GDTA.AnswerID IN (");
 
@@ -235,7 +236,7 @@ namespace WeltaRia.Data {
     }
 
     private void LoadEntryDoorGlassDefinitionQuestionsAnswers(EntryDoorGlassDefinition Definition) {
-      if (Definition == null || m_eCurrentSchemaVersion < DBSchemaVersions.v2_4)
+      if (Definition == null || m_eCurrentSchemaVersion < EPPlusSchemaVersionNumber.v2_4)
         return;
 
       StringBuilder sbCommand = new StringBuilder();
@@ -263,7 +264,7 @@ namespace WeltaRia.Data {
     /// fresh list is started whenever the ID changes.
     /// </summary>
     private void LoadEntryDoorGlassDefinitionQuestionsAnswers(IDictionary<Guid, List<EntryDoorGlassDefinition>> Definition) {
-      if (Definition == null || m_eCurrentSchemaVersion < DBSchemaVersions.v2_4)
+      if (Definition == null || m_eCurrentSchemaVersion < EPPlusSchemaVersionNumber.v2_4)
         return;
 
       StringBuilder sbCommand = new StringBuilder();
@@ -309,7 +310,7 @@ namespace WeltaRia.Data {
     }
 
     private void LoadEntryDoorGlassDefinitionImages(EntryDoorGlassDefinition Definition) {
-      if (Definition == null || m_eCurrentSchemaVersion < DBSchemaVersions.v2_4)
+      if (Definition == null || m_eCurrentSchemaVersion < EPPlusSchemaVersionNumber.v2_4)
         return;
 
       StringBuilder sbCommand = new StringBuilder();
@@ -336,7 +337,7 @@ namespace WeltaRia.Data {
     }
 
     private void LoadEntryDoorGlassDefinitionImages(IDictionary<Guid, List<EntryDoorGlassDefinition>> Definition) {
-      if (Definition == null || m_eCurrentSchemaVersion < DBSchemaVersions.v2_4)
+      if (Definition == null || m_eCurrentSchemaVersion < EPPlusSchemaVersionNumber.v2_4)
         return;
 
       StringBuilder sbCommand = new StringBuilder();

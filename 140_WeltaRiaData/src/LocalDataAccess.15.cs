@@ -226,7 +226,7 @@ namespace WeltaRia.Data
             get
             {
                 SQLConnectionType retVal;
-                if (m_ProviderType == DataProviderType.OleDb)
+                if (m_ProviderType == DataProviderType.OLEDB)
                 {
                     retVal = SQLConnectionType.OLEDB;
                 }
@@ -250,7 +250,7 @@ namespace WeltaRia.Data
         public IDbConnection CreateConnectionObject()
         {
             IDbConnection connection = null;
-            if (m_ProviderType == DataProviderType.OleDb)
+            if (m_ProviderType == DataProviderType.OLEDB)
             {
                 connection = new OleDbConnection();
             }
@@ -275,7 +275,7 @@ namespace WeltaRia.Data
         public IDbDataAdapter CreateDataAdapterObject()
         {
             IDbDataAdapter adapter = null;
-            if (m_ProviderType == DataProviderType.OleDb)
+            if (m_ProviderType == DataProviderType.OLEDB)
             {
                 adapter = new OleDbDataAdapter();
             }

@@ -773,11 +773,11 @@ namespace WeltaRia.Data {
 			bool cannotUse = true;
 			string select = "SELECT ";
 			// MsSql
-			if (m_ProviderType == DataProviderType.SqlServer) {
+			if (m_ProviderType == DataProviderType.MsSqlServer) {
 				select += "TOP 1 ";
 			}
 			select += "DimensionID From Dimensions";
-			if (m_ProviderType == DataProviderType.SQLite) {
+			if (m_ProviderType == DataProviderType.SqLite) {
 				select += " LIMIT 1";
 			}
 			using (System.Data.Common.DbCommand oCommand = DBFactory.GetCommand(m_ProviderType, select, pplusConn)) {

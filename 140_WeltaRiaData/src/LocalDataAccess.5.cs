@@ -5,6 +5,7 @@ using System.Data;
 using System.Linq;
 using TormeVex;
 using ZALDETIA.LocalDataAccess;
+using SchemaVersions = WeltaRia.DBSchemaVersions;
 
 namespace WeltaRia.Data
 {
@@ -29,12 +30,12 @@ namespace WeltaRia.Data
                 oDim.CommonLogicValue = (WeltaRia.CommonLogicValues)Convert.ToInt32(reader["CommonLogicValue"]);
             }
 
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version3 && reader["IncludeInAttributeDisplay"] != System.DBNull.Value)
+            if (m_eCurrentSchemaVersion >= SchemaVersions.Version3 && reader["IncludeInAttributeDisplay"] != System.DBNull.Value)
             {
                 oDim.IncludeInAttributeDisplay = Convert.ToBoolean(reader["IncludeInAttributeDisplay"]);
             }
 
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version33)
+            if (m_eCurrentSchemaVersion >= SchemaVersions.Version33)
             {
                 if (reader["ConsistencyCheck"] != System.DBNull.Value)
                 {
@@ -46,7 +47,7 @@ namespace WeltaRia.Data
                 }
             }
 
-            if (LoadRequireAllUnits && m_eCurrentSchemaVersion >= DBSchemaVersions.Version10 && reader["RequireAllUnitsInWindowSetSelected"] != System.DBNull.Value)
+            if (LoadRequireAllUnits && m_eCurrentSchemaVersion >= SchemaVersions.Version10 && reader["RequireAllUnitsInWindowSetSelected"] != System.DBNull.Value)
             {
                 oDim.RequireAllUnitsInWindowSetSelected =
                     Convert.ToBoolean(reader["RequireAllUnitsInWindowSetSelected"]);
@@ -77,19 +78,19 @@ namespace WeltaRia.Data
             }
 
             //Only Control dimensions should support this field, so that's how we are verifying them here
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version14 && reader["UnansweredStopType"] != System.DBNull.Value)
+            if (m_eCurrentSchemaVersion >= SchemaVersions.Version14 && reader["UnansweredStopType"] != System.DBNull.Value)
             {
                 oDim.UnansweredStopType = (StopTypeEnum)Convert.ToInt32(reader["UnansweredStopType"]);
             }
 
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version25 && reader["ShowAlternateUOM"] != System.DBNull.Value)
+            if (m_eCurrentSchemaVersion >= SchemaVersions.Version25 && reader["ShowAlternateUOM"] != System.DBNull.Value)
             {
                 oDim.ShowAlternateUOM = Convert.ToBoolean(reader["ShowAlternateUOM"]);
             }
 
             // we can't count on MeasurementType to determine whether we should load text help
             // since MeasurementType can only == Inch, Meter, DBU
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version66)
+            if (m_eCurrentSchemaVersion >= SchemaVersions.Version66)
             {
                 DataAccessStatic.AddInfoLinks(oDim, reader, eTranslationTable, oDim.DimensionID.ToString(), m_bEnableTranslator, m_oTranslator);
             }
@@ -141,7 +142,7 @@ namespace WeltaRia.Data
                 oAnswer.DefaultVisible = visible;
                 dimension.Answers.Add(oAnswer);
 
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version10)
+                if (m_eCurrentSchemaVersion >= SchemaVersions.Version10)
                 {
                     if (dr["HelpImage"] != System.DBNull.Value)
                     {
@@ -278,11 +279,11 @@ namespace WeltaRia.Data
                     if (retval == null)
                     {
                         string sql1 = "select Moniker, DISPNAME, NAME, TreeID, Facing, Stackable, KeepGrowVisible, CenterStack, MullsDefineStandard";
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version6)
+                        if (m_eCurrentSchemaVersion >= SchemaVersions.Version6)
                         {
                             sql1 += ", ShapeID, ProductTypeID, SeriesID, ProductConfigurationID, BaseProductTypeID, ObjectTypeID";
                         }
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version54)
+                        if (m_eCurrentSchemaVersion >= SchemaVersions.Version54)
                         {
                             sql1 += ", FlankerCallSizeAvailability";
                         }
@@ -320,7 +321,7 @@ namespace WeltaRia.Data
                                     tempName = reader["Name"].ToString();
                                     tempTreeID = Convert.ToInt32(reader["TreeID"]);
 
-                                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version6)
+                                    if (m_eCurrentSchemaVersion >= SchemaVersions.Version6)
                                     {
                                         //Handle null values for the foreign keys
                                         tempProductConfig = reader["ProductConfigurationID"];
@@ -336,7 +337,7 @@ namespace WeltaRia.Data
                                     tempKeepGrowVisible = Convert.ToBoolean(Convert.ToInt32(reader["KeepGrowVisible"]));
                                     tempCenterStack = Convert.ToBoolean(Convert.ToInt32(reader["CenterStack"]));
                                     tempMullsDefineStandard = reader["MullsDefineStandard"];
-                                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version54 && reader["FlankerCallSizeAvailability"] != DBNull.Value)
+                                    if (m_eCurrentSchemaVersion >= SchemaVersions.Version54 && reader["FlankerCallSizeAvailability"] != DBNull.Value)
                                     {
                                         tempFCSA = (FlankerCallSizeAvailability)Enum.ToObject(typeof(FlankerCallSizeAvailability), Convert.ToByte(reader["FlankerCallSizeAvailability"]));
                                     }
@@ -365,7 +366,7 @@ namespace WeltaRia.Data
                                 retval.Name = DataAccessStatic.Translate(tempName, TranslationTables.Windowset, retval.WSID.ToString(), "Name", m_bEnableTranslator, m_oTranslator);
                                 retval.TreeID = tempTreeID;
 
-                                if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version6)
+                                if (m_eCurrentSchemaVersion >= SchemaVersions.Version6)
                                 {
                                     //Same note goes here as above - we are checking for non-null values, and if not null, we will assume the cast from
                                     //DB float / double / int is the same
@@ -420,7 +421,7 @@ namespace WeltaRia.Data
 
                                 // If we're using product group dates (scheme 4 or better is required for this)
                                 // then get the associated WID
-                                if ((m_oAppConfig == null || m_oAppConfig.UseProductGroupDates) && m_eCurrentSchemaVersion >= DBSchemaVersions.Version4
+                                if ((m_oAppConfig == null || m_oAppConfig.UseProductGroupDates) && m_eCurrentSchemaVersion >= SchemaVersions.Version4
                                     && retval.ObjectType == WindowObjectTypes.Windowset)
                                 {
                                     sql1 = "select WID from WindowsToWindowSets where WSID = " + Convert.ToString(WSID);

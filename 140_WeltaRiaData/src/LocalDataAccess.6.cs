@@ -259,7 +259,7 @@ namespace WeltaRia.Data
                     // Float dimensions are bound as parameters, except on MySQL. Otherwise they
                     // are inlined as text in the "r" round-trip format with the invariant culture,
                     // so the decimal separator is always '.' and 0.1f is written as 0.1.
-                    bool bParam = (Width is float && m_ProviderType != DataProviderType.MySQL);
+                    bool bParam = (Width is float && m_ProviderType != DataProviderType.MySql);
 
                     string strDim1 = bParam ? "?" : Convert.ToSingle(Width).ToString("r", System.Globalization.CultureInfo.InvariantCulture);
                     string strDim2 = bParam ? "?" : Convert.ToSingle(Height).ToString("r", System.Globalization.CultureInfo.InvariantCulture);
@@ -308,7 +308,7 @@ namespace WeltaRia.Data
                         strSQL += "order by TotalWidthAndHeight ASC";
                     }
 
-                    if (m_ProviderType == DataProviderType.MySQL)
+                    if (m_ProviderType == DataProviderType.MySql)
                     {
                         strSQL += " LIMIT 1";   // Only return the closest match
                     }
@@ -875,7 +875,7 @@ namespace WeltaRia.Data
         public string LookupDimAttr(string Code, string Group, string Width, string Height, ref PricingReturnCodes ReturnCode)
         {
             // Defaults to width-first rounding and an empty business segment.
-            return LookupDimAttr(Code, Group, Width, Height, ref ReturnCode, RoundFirst.Width);
+            return LookupDimAttr(Code, Group, Width, Height, ref ReturnCode, RoundFirst.WIDTH);
         }
 
         public string LookupDimAttr(string Code, string Group, float Width, float Height, ref PricingReturnCodes ReturnCode, RoundFirst roundFirst, string bizSegment)
@@ -901,7 +901,7 @@ namespace WeltaRia.Data
 
         public string LookupDimAttr(string Code, string Group, float Width, float Height, ref PricingReturnCodes ReturnCode)
         {
-            return LookupDimAttr(Code, Group, Width, Height, ref ReturnCode, RoundFirst.Width);
+            return LookupDimAttr(Code, Group, Width, Height, ref ReturnCode, RoundFirst.WIDTH);
         }
 
 
@@ -1041,12 +1041,12 @@ namespace WeltaRia.Data
 
         public float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, ref PricingReturnCodes ReturnCode, int priceBook, string bizSegment)
         {
-            return LookupPricingDim(PriceCode, PriceGroup, Width, Height, ref ReturnCode, RoundFirst.Width, priceBook, bizSegment);
+            return LookupPricingDim(PriceCode, PriceGroup, Width, Height, ref ReturnCode, RoundFirst.WIDTH, priceBook, bizSegment);
         }
 
         public float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, ref PricingReturnCodes ReturnCode, int priceBook)
         {
-            return LookupPricingDim(PriceCode, PriceGroup, Width, Height, ref ReturnCode, RoundFirst.Width, priceBook);
+            return LookupPricingDim(PriceCode, PriceGroup, Width, Height, ref ReturnCode, RoundFirst.WIDTH, priceBook);
         }
 
         /// <summary>
@@ -1059,7 +1059,7 @@ namespace WeltaRia.Data
         /// <returns>The pricing result.</returns>
         public float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, ref PricingReturnCodes ReturnCode)
         {
-            return LookupPricingDim(PriceCode, PriceGroup, Width, Height, ref ReturnCode, RoundFirst.Width, 0);
+            return LookupPricingDim(PriceCode, PriceGroup, Width, Height, ref ReturnCode, RoundFirst.WIDTH, 0);
         }
 
 

@@ -106,7 +106,7 @@ namespace WeltaRia.Data
                 // load and goes straight to the clone at line 206.
                 if (window == null)
                 {
-                    if (this.ePKDataMethod == PKDataMethods.PKDLLDataMethod)
+                    if (this.ePKDataMethod == PKDataMethods.DB)
                     {
                         string windowsSql = "select Moniker, WrapID";
                         // ObjectTypeID exists only from schema version six onward, so the column
@@ -159,7 +159,7 @@ namespace WeltaRia.Data
                             }
                         }
                     }
-                    else if (this.ePKDataMethod == PKDataMethods.PKGeneratedQAMethod)
+                    else if (this.ePKDataMethod == PKDataMethods.DLL)
                     {
                         // In DLL mode no windows row is read. The moniker is built from the WID,
                         // and questions come from the generated class instead of

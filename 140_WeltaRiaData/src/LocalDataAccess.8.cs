@@ -7,6 +7,7 @@ using TormeVex;
 using WeltaRia;
 using ZALDETIA.LocalDataAccess;
 using PKDLLTypes = TormeVex.PKDLLTypes;
+using SchemaVersionNumber = WeltaRia.DBSchemaVersions;
 
 namespace WeltaRia.Data
 {
@@ -30,15 +31,15 @@ namespace WeltaRia.Data
                 }
                 // Older schemas return the window group without loading any dimensions or Q&A
                 // data. The PK data method is checked only on schemas from this version on.
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.ZaldetiaSchemaV12_3_651_0)
+                if (m_eCurrentSchemaVersion >= SchemaVersionNumber.ZaldetiaSchemaV12_3_651_0)
                 {
                     switch (ePKDataMethod)
                     {
-                        case PKDataMethods.PKDLLDataMethod:
+                        case PKDataMethods.Dimensions:
                             this.LoadWindowGroupDimensions(oWindowGroup);
                             break;
 
-                        case PKDataMethods.PKGeneratedQAMethod:
+                        case PKDataMethods.QuestionAnswer:
                             DataAccessStatic.LoadWindowGroupPKGeneratedQA(oWindowGroup);
                             break;
 
@@ -64,7 +65,7 @@ namespace WeltaRia.Data
             // On older schemas, or when the table query raises an OleDbException, this returns an
             // empty string instead of throwing. An id with no matching row also returns an empty
             // string.
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ZaldetiaSchemaV82_5_1_2_2130_0)
+            if (m_eCurrentSchemaVersion >= SchemaVersionNumber.ZaldetiaSchemaV82_5_1_2_2130_0)
             {
                 try
                 {
@@ -240,7 +241,7 @@ namespace WeltaRia.Data
                 {
                     switch (ePKDataMethod)
                     {
-                        case PKDataMethods.PKDLLDataMethod:
+                        case PKDataMethods.Dimensions:
                             //LOAD WRAPPING Q
                             //Question Cache
                             if (m_WrapQACache == null)
@@ -265,7 +266,7 @@ namespace WeltaRia.Data
                             mwgMWG.WrappingDLL.QuestionGroups = (QuestionGroupList)oQuestions.Clone();
                             break;
 
-                        case PKDataMethods.PKGeneratedQAMethod:
+                        case PKDataMethods.QuestionAnswer:
                             DataAccessStatic.LoadWrappingPKGeneratedQA(mwgMWG.WrappingDLL, m_oAppConfig);
                             break;
 
@@ -297,11 +298,11 @@ namespace WeltaRia.Data
 			strSQL = "SELECT WrappingQuestions.*, "
 				+ "WrappingQuestionGroups.groupname, "
 				+ "WrappingQuestionGroups.backendname as groupbackendname, WrappingQuestionGroups.GroupOrder, DefaultAnswer ";
-			if (m_eCurrentSchemaVersion >= DBSchemaVersions.ZaldetiaSchemaV5_4_645_8)
+			if (m_eCurrentSchemaVersion >= SchemaVersionNumber.ZaldetiaSchemaV5_4_645_8)
 				strSQL += ", WrappingQuestionGroups.DefaultExpandedState ";
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ZaldetiaSchemaV17_9_3) // and 18.0+
+            if (m_eCurrentSchemaVersion >= SchemaVersionNumber.ZaldetiaSchemaV17_9_3) // and 18.0+
                 strSQL += DataAccessStatic.AddInfoLinksSelect("WrappingQuestionGroups");
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ZaldetiaSchemaV17_9_3) // and 18.0+
+            if (m_eCurrentSchemaVersion >= SchemaVersionNumber.ZaldetiaSchemaV17_9_3) // and 18.0+
                 strSQL += DataAccessStatic.AddInfoLinksSelect("WrappingQuestions");
 			strSQL += "FROM (WrappingQuestionGroups INNER JOIN WrappingQuestions ON WrappingQuestionGroups.GroupID = WrappingQuestions.GroupID) INNER JOIN WrapToQuestions ON WrappingQuestions.QuestionID = WrapToQuestions.QuestionID ";
 			strSQL += "where WrapToQuestions.WrapID = " + WrapID.ToString();
@@ -344,10 +345,10 @@ namespace WeltaRia.Data
 								group.Name = DataAccessStatic.Translate(row["GroupName"].ToString(), TranslationTables.QuestionGroups, group.ID.ToString(), 
                                     "GroupName",m_bEnableTranslator, m_oTranslator);
 								sCurrentCategory = (string)row["GroupName"];
-								if (m_eCurrentSchemaVersion >= DBSchemaVersions.ZaldetiaSchemaV5_4_645_8)
+								if (m_eCurrentSchemaVersion >= SchemaVersionNumber.ZaldetiaSchemaV5_4_645_8)
 									group.CurrentState = (ExpandedState)(row["DefaultExpandedState"] == DBNull.Value ? 0 : Convert.ToInt32(row["DefaultExpandedState"]));
 
-                                if (m_eCurrentSchemaVersion >= DBSchemaVersions.ZaldetiaSchemaV17_9_3) // and 18.0+
+                                if (m_eCurrentSchemaVersion >= SchemaVersionNumber.ZaldetiaSchemaV17_9_3) // and 18.0+
                                     DataAccessStatic.AddInfoLinks("WrappingQuestionGroups", group, row, TranslationTables.QuestionGroups, 
                                         group.ID.ToString(),m_bEnableTranslator,m_oTranslator);
 							}
@@ -369,11 +370,11 @@ namespace WeltaRia.Data
                             // be restored after rules change Visible.
                             question.DefaultVisible = bVisible;
 							question.BackendName = (string)row["BackendName"];
-							if (m_eCurrentSchemaVersion >=DBSchemaVersions.ZaldetiaSchemaV5_8_451_5)
+							if (m_eCurrentSchemaVersion >=SchemaVersionNumber.ZaldetiaSchemaV5_8_451_5)
 								if (!row.IsNull("IncludeInAttributeDisplay"))
 									question.IncludeInAttributeDisplay = Convert.ToBoolean(row["IncludeInAttributeDisplay"]);
 							//MSBUG 1929
-							if (m_eCurrentSchemaVersion >= DBSchemaVersions.ZaldetiaSchemaV5_8_453_12)
+							if (m_eCurrentSchemaVersion >= SchemaVersionNumber.ZaldetiaSchemaV5_8_453_12)
 							{
 								if (!row.IsNull("ConsistencyCheck"))
 									question.CheckConsistency = Convert.ToBoolean(row["ConsistencyCheck"]);
@@ -403,12 +404,12 @@ namespace WeltaRia.Data
 
 
                             // EPLUS-10553
-                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ZaldetiaSchemaV17_9_3 && !row.IsNull("AllowDrawingPreview"))
+                            if (m_eCurrentSchemaVersion >= SchemaVersionNumber.ZaldetiaSchemaV17_9_3 && !row.IsNull("AllowDrawingPreview"))
                                 question.AllowDrawingPreview = Convert.ToBoolean(row["AllowDrawingPreview"]);
 
 							question.CommonLogicValue = CommonLogicValues.None;
 
-                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ZaldetiaSchemaV17_9_3) // and 18.0+
+                            if (m_eCurrentSchemaVersion >= SchemaVersionNumber.ZaldetiaSchemaV17_9_3) // and 18.0+
                                 DataAccessStatic.AddInfoLinks("WrappingQuestions", question, row, TranslationTables.Questions, question.QuestionID.ToString(),
                                     m_bEnableTranslator,m_oTranslator);
 
@@ -450,7 +451,7 @@ namespace WeltaRia.Data
             DataAccessTraceHelper.AddDebugTrace(m_oAppConfig, m_cTracePrefix, "LoadWrapAnswers");
 
             string SQL = "SELECT WrappingAnswers.* ";
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ZaldetiaSchemaV17_9_3) // and 18.0+
+            if (m_eCurrentSchemaVersion >= SchemaVersionNumber.ZaldetiaSchemaV17_9_3) // and 18.0+
                 SQL += DataAccessStatic.AddInfoLinksSelect("WrappingAnswers");
             if (DataAccessStatic.HasAnswerHoverText(m_eCurrentSchemaVersion))
                 SQL += ", WAHD.Text ";
@@ -499,7 +500,7 @@ namespace WeltaRia.Data
                                 TranslationTables.Answers, answer.ID.ToString(), "DisplayName",
                                 m_bEnableTranslator, m_oTranslator);
 
-                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ZaldetiaSchemaV17_9_3) // and 18.0+
+                            if (m_eCurrentSchemaVersion >= SchemaVersionNumber.ZaldetiaSchemaV17_9_3) // and 18.0+
                                 DataAccessStatic.AddInfoLinks("WrappingAnswers", answer, row, TranslationTables.Answers,
                                     answer.ID.ToString(), m_bEnableTranslator, m_oTranslator);
 
@@ -574,7 +575,7 @@ namespace WeltaRia.Data
 
 			// Schemas older than this version get an empty list, which is neither cached nor
 			// locked.
-			if (this.m_eCurrentSchemaVersion < DBSchemaVersions.ZaldetiaSchemaV5_0_443_11)
+			if (this.m_eCurrentSchemaVersion < SchemaVersionNumber.ZaldetiaSchemaV5_0_443_11)
 				return new LimitationValueList();
             lock (m_oLocker)
             {
@@ -636,7 +637,7 @@ namespace WeltaRia.Data
 
 		public CallWidthToCallHeightList GetWindowCallSizeAnswers(string ShortDescription)
 		{
-			if (this.m_eCurrentSchemaVersion < DBSchemaVersions.ZaldetiaSchemaV6_1_3_9)
+			if (this.m_eCurrentSchemaVersion < SchemaVersionNumber.ZaldetiaSchemaV6_1_3_9)
 				return new CallWidthToCallHeightList();
             lock (m_oLocker)
             {
@@ -646,7 +647,7 @@ namespace WeltaRia.Data
                     oRet = new CallWidthToCallHeightList();
                     // The MeetsEgress column is only selected on schemas that have it, and
                     // reader[2] is read only in that case.
-                    bool bMeetsEgress = this.m_eCurrentSchemaVersion >= DBSchemaVersions.ZaldetiaSchemaV5_11_10_26;
+                    bool bMeetsEgress = this.m_eCurrentSchemaVersion >= SchemaVersionNumber.ZaldetiaSchemaV5_11_10_26;
                     // Single quotes are doubled so the description stays one SQL string literal.
                     // For example, O'Neil becomes O''Neil. A null description produces an empty
                     // literal.
@@ -681,7 +682,7 @@ namespace WeltaRia.Data
         {
             // Schemas older than this version have no WindowsetCallSizeAnswers table, so an empty
             // list is returned.
-            if (m_eCurrentSchemaVersion < DBSchemaVersions.ZaldetiaSchemaV99_6_0_0_DISCON_11110)
+            if (m_eCurrentSchemaVersion < SchemaVersionNumber.ZaldetiaSchemaV99_6_0_0_DISCON_11110)
                 return new CallWidthToCallHeightList();
             lock (m_oLocker)
             {
@@ -713,7 +714,7 @@ namespace WeltaRia.Data
 
 		public DimensionAnswerTargetValueList GetWindowExtraDimensionCallSizeAnswers(string ShortDescription, MeasurementTypes TargetDimensionKind)
 		{
-			if(this.m_eCurrentSchemaVersion < DBSchemaVersions.ZaldetiaSchemaV6_1_3_9)
+			if(this.m_eCurrentSchemaVersion < SchemaVersionNumber.ZaldetiaSchemaV6_1_3_9)
 				return new DimensionAnswerTargetValueList();
 		    lock (m_oLocker)
 		    {

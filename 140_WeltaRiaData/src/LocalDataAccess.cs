@@ -614,7 +614,7 @@ namespace WeltaRia.Data
                 // selects MDB, and every other extension is opened as SQLite.
                 if (mdbFileInfo.Extension.ToUpper() == ".MDB")
                 {
-                    this.m_ProviderType = DataProviderType.OleDb;
+                    this.m_ProviderType = DataProviderType.MDB;
                 }
                 else
                 {
@@ -1001,7 +1001,7 @@ namespace WeltaRia.Data
         {
             switch (m_ProviderType)
             {
-                case DataProviderType.OleDb:
+                case DataProviderType.MDB:
                     return "<DB_PASSWORD>";
                 case DataProviderType.SQLite:
                     return GetLocalDBPasswordForSQLLite(dbPath);

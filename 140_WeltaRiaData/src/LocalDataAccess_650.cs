@@ -34,7 +34,7 @@ namespace WeltaRia.Data
             using (IDbCommand tempSql = DBFactory.GetCommand(m_ProviderType))
             {
                 //get command for lookup 
-                string strSQL = m_ProviderType == DataProviderType.SqlServer ? "SELECT TOP 1 price FROM dimpricing" : "SELECT price FROM dimpricing";
+                string strSQL = m_ProviderType == DataProviderType.MSSQL ? "SELECT TOP 1 price FROM dimpricing" : "SELECT price FROM dimpricing";
 
                 if (m_eCurrentSchemaVersion >= DBSchemaVersions.Schema_24_00_00_07)
                 {
@@ -215,7 +215,7 @@ namespace WeltaRia.Data
                 //get command for lookup 
                 string strSQL = "select ";
 
-                if (m_ProviderType == DataProviderType.SqlServer)                
+                if (m_ProviderType == DataProviderType.MSSQL)                
                     strSQL += "TOP 1 ";
 
                 strSQL += "price ";
@@ -394,7 +394,7 @@ namespace WeltaRia.Data
                     //get command for lookup 
                     string strSQL = "SELECT ";
 
-                    if (m_ProviderType == DataProviderType.SqlServer)
+                    if (m_ProviderType == DataProviderType.MSSQL)
                     {
                         strSQL += "TOP 1 ";
                     }

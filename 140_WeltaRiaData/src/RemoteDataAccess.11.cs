@@ -9,6 +9,7 @@ using System.IO.Compression;
 using TormeVex;
 using TormeVex.Scheduling;
 using WeltaRia;
+using ASchemaVersions = WeltaRia.DBSchemaVersions;
 
 namespace WeltaRia.Data
 {
@@ -265,7 +266,7 @@ namespace WeltaRia.Data
 
 				//To prevent an exception during the Paradigm+ installation process, we check the schema version and only
                 //set the dimensions if the window group dimensions table exists.
-				if(m_eCurrentSchemaVersion >= DBSchemaVersions.WindowGroupDimensions)
+				if(m_eCurrentSchemaVersion >= ASchemaVersions.WindowGroupDimensions)
                 {
                     // Only a load that failed with an exception is rethrown. A null result with no
                     // exception reaches the dimension load below.
@@ -300,7 +301,7 @@ namespace WeltaRia.Data
             SqlCommand command = null;
             string retValue = String.Empty;
 
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.WindowGroupDimensions_2)
+            if (m_eCurrentSchemaVersion >= ASchemaVersions.WindowGroupDimensions_2)
             {
                 command = new SqlCommand("GetBusinessSegmentCode", pplusConn);
                 command.CommandType = CommandType.StoredProcedure;
@@ -309,7 +310,7 @@ namespace WeltaRia.Data
                 paramBizCode.Value = bizSegmentID;
                 command.Parameters.Add(paramBizCode);
             }
-            else if (m_eCurrentSchemaVersion >= DBSchemaVersions.MullDecoratorName)
+            else if (m_eCurrentSchemaVersion >= ASchemaVersions.MullDecoratorName)
             {
                 //Get the code directly.  We use this in the case where we support 2820, and they have run the newest scripts.
                 command = new SqlCommand("select Code from businesssegments with (NOLOCK) where id = " + bizSegmentID.ToString(), pplusConn);
@@ -423,7 +424,7 @@ namespace WeltaRia.Data
 
 				// Older schemas lack the room question tables, so rooms come back without
 				// questions.
-				if(m_eCurrentSchemaVersion >= DBSchemaVersions.RoomProperties)
+				if(m_eCurrentSchemaVersion >= ASchemaVersions.RoomProperties)
 				{
 					LoadRoomQuestions(oRoom);
 				}
@@ -440,7 +441,7 @@ namespace WeltaRia.Data
 
                 // Newer schemas use the stored procedure. Older ones build the column list by
                 // version so that columns which do not exist yet are never selected.
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.ExtendedPerformanceRemote)
+                if (m_eCurrentSchemaVersion >= ASchemaVersions.ExtendedPerformanceRemote)
                 {
                     commQuestion = new SqlCommand("LoadRoomQuestions", sqlConn);
                     commQuestion.CommandType = CommandType.StoredProcedure;
@@ -449,7 +450,7 @@ namespace WeltaRia.Data
                 {
                     string sql = @"SELECT Q.QuestionID, Q.Visible, Q.DisplayName, Q.QuestionType, Q.ConvertUOM, Q.QuestionOrder, Q.BackendName, Q.IncludeInAttributeDisplay, Q.DefaultAnswer ";
 
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.InconsistentSetupCheck)
+                    if (m_eCurrentSchemaVersion >= ASchemaVersions.InconsistentSetupCheck)
                     {
                         sql += ", Q.ConsistencyCheck, Q.ConsistencyCheckLockedForExternal ";
 
@@ -497,7 +498,7 @@ namespace WeltaRia.Data
                     }
                     // The consistency columns are read only when the same version check added them
                     // to the query above, or the reader would throw on a missing column.
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.InconsistentSetupCheck)
+                    if (m_eCurrentSchemaVersion >= ASchemaVersions.InconsistentSetupCheck)
                     {
                         Object oConsistency = readerQuestion["ConsistencyCheck"];
                         if (oConsistency != DBNull.Value)
@@ -537,7 +538,7 @@ namespace WeltaRia.Data
                 using (SqlConnection sqlConn = this.GetSQLConnection())
                 {
                     SqlCommand commAnswer;
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.ExtendedPerformanceRemote)
+                    if (m_eCurrentSchemaVersion >= ASchemaVersions.ExtendedPerformanceRemote)
                     {
                         commAnswer = new SqlCommand("LoadRoomQuestionAnswers", sqlConn);
                         commAnswer.CommandType = CommandType.StoredProcedure;

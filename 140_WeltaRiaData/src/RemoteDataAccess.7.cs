@@ -7,6 +7,7 @@ using System.Text;
 
 using TormeVex;
 using WeltaRia.Data.Cache;
+using SchemaVersion = WeltaRia.DBSchemaVersions;
 
 namespace WeltaRia.Data
 {
@@ -236,7 +237,7 @@ namespace WeltaRia.Data
 
                     // From Version44 the name comes from a stored procedure; older schemas read
                     // the table directly.
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version44)
+                    if (m_eCurrentSchemaVersion >= SchemaVersion.Version44)
                     {
                         oCommand = new SqlCommand("GetWindowSetName", oSQLConnection);
                         oCommand.CommandType = CommandType.StoredProcedure;
@@ -287,7 +288,7 @@ namespace WeltaRia.Data
                     if (altFullName != null) return altFullName;
 
                     //Default behaviour
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version44)
+                    if (m_eCurrentSchemaVersion >= SchemaVersion.Version44)
                     {
                         oCommand = new SqlCommand("GetWindowSetName", oSQLConnection);
                         oCommand.CommandType = CommandType.StoredProcedure;
@@ -703,7 +704,7 @@ namespace WeltaRia.Data
                     // Reached only when both caches miss, so the database is queried only then.
                     if (oParametric == null) //Try to get it from the DB, but no need to do this if we checked the cache above.
                     {
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version40)
+                        if (m_eCurrentSchemaVersion >= SchemaVersion.Version40)
                         {
                             string sMoniker = "";
                             string getMonikerQuery = "dbo.GetMonikerForParametric";

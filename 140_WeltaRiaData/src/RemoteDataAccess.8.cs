@@ -5,6 +5,7 @@ using WeltaRia;
 using TormeVex;
 using TormeVex.ProductGroups;
 using TormeVex.CentralizedProductFiltering;
+using SchemaVersionEnum = WeltaRia.DBSchemaVersions;
 
 namespace WeltaRia.Data
 {
@@ -54,7 +55,7 @@ namespace WeltaRia.Data
             string sqlStr;
             DimensionList dl = new DimensionList();
 
-            if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_2_0_0_24)
+            if (this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_2_0_0_24)
             {
                 sqlStr = "GetWindowDimensions";
             }
@@ -67,7 +68,7 @@ namespace WeltaRia.Data
             }
 
             SqlCommand cmd = new SqlCommand(sqlStr, pplusConn);
-            if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_2_0_0_24)
+            if (this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_2_0_0_24)
             {
                 cmd.CommandType = CommandType.StoredProcedure;
                 cmd.Parameters.AddWithValue("@WID", WID);
@@ -117,7 +118,7 @@ namespace WeltaRia.Data
             DimensionList dl = new DimensionList();
 
             SqlCommand cmd = null;
-            if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_2_0_0_24)
+            if (this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_2_0_0_24)
             {
                 cmd = new SqlCommand("GetWindowSetDimensions", pplusConn);
                 cmd.CommandType = CommandType.StoredProcedure;
@@ -166,11 +167,11 @@ namespace WeltaRia.Data
             }
             // Columns newer than the schema version are not read, because reading a column the
             // result set lacks would throw.
-            if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_2_0_0_3 && reader["IncludeInAttributeDisplay"] != DBNull.Value)
+            if (this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_2_0_0_3 && reader["IncludeInAttributeDisplay"] != DBNull.Value)
             {
                 d.IncludeInAttributeDisplay = Convert.ToBoolean(reader["IncludeInAttributeDisplay"]);
             }
-            if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_2_0_1_0)
+            if (this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_2_0_1_0)
             {
                 if (reader["ConsistencyCheck"] != DBNull.Value)
                 {
@@ -185,7 +186,7 @@ namespace WeltaRia.Data
 
             if (LoadRequireAllUnits)
             {
-                if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_2_0_0_10)
+                if (this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_2_0_0_10)
                 {
                     if (reader["RequireAllUnitsInWindowSetSelected"] != DBNull.Value)
                     {
@@ -211,7 +212,7 @@ namespace WeltaRia.Data
                 d.BackendName = reader["DisplayName"].ToString();
             }
 
-            if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_2_0_0_14)
+            if (this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_2_0_0_14)
             {
                 if (reader["UnansweredStopType"] != DBNull.Value)
                 {
@@ -219,7 +220,7 @@ namespace WeltaRia.Data
                 }
             }
 
-            if(this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_2_0_0_25)
+            if(this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_2_0_0_25)
             {
                 if (reader["ShowAlternateUOM"] != DBNull.Value)
                 {
@@ -227,7 +228,7 @@ namespace WeltaRia.Data
                 }
             }
 
-            if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_3_0_0_0)
+            if (this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_3_0_0_0)
             {
                 DataAccessStatic.AddInfoLinks(
                     (IInfoLinkEntity)d
@@ -254,12 +255,12 @@ namespace WeltaRia.Data
             // get the dimension
 
             DimensionList dl = new DimensionList();
-            if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_2_0_0_12)
+            if (this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_2_0_0_12)
             {
                 using (SqlConnection pplusConn = this.GetSQLConnection())
                 {
                     SqlCommand cmd = null;
-                    if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_2_0_0_24)
+                    if (this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_2_0_0_24)
                     {
                         cmd = new SqlCommand("GetWindowGroupDimensions", pplusConn);
                         cmd.CommandType = CommandType.StoredProcedure;
@@ -329,7 +330,7 @@ namespace WeltaRia.Data
             DataSet ds;
             SystemSetting sa;
             SystemSettingList sl = null;
-            if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_2_0_0_16)
+            if (this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_2_0_0_16)
             {
                 sqlStr = "GetWindowSystemSettings";
             }
@@ -435,7 +436,7 @@ namespace WeltaRia.Data
             // The extensible options are loaded first, and then the standard answer query below
             // still runs and replaces oMull.Answers. The order matters for whatever the extensible
             // load sets on the mull.
-            if (this.m_oAppConfig.UseExtendedMullDatabaseStructure && this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_2_0_0_13)
+            if (this.m_oAppConfig.UseExtendedMullDatabaseStructure && this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_2_0_0_13)
             {
                 this.LoadExtensibleMullAnswers(oMull, WSID, eType, bUseProductGroups, oProductGroupKey);
             }
@@ -448,7 +449,7 @@ namespace WeltaRia.Data
 
             using (SqlConnection pplusConn = this.GetSQLConnection())
             {
-                if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_2_0_0_44)
+                if (this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_2_0_0_44)
                 {
                     cmd = new SqlCommand("LoadMullAnswers", pplusConn);
                     cmd.CommandType = CommandType.StoredProcedure;
@@ -587,7 +588,7 @@ namespace WeltaRia.Data
                             ma.BackendName = ma.DisplayName;
                         }
 
-                        if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_2_0_0_48)
+                        if (this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_2_0_0_48)
                         {
                             if (rd["HelpImage"] != DBNull.Value)
                             {
@@ -622,7 +623,7 @@ namespace WeltaRia.Data
                     SqlCommand cmd;
                     using (SqlConnection pplusConn = this.GetSQLConnection())
                     {
-                        if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version_2_0_0_44)
+                        if (this.m_eCurrentSchemaVersion >= SchemaVersionEnum.Version_2_0_0_44)
                         {
                             string sOrientation = (MullOrientations.Horizontal) == eOrientation ? "H" : "V";
                             

@@ -10,6 +10,7 @@ using WeltaRia;
 using TormeVex;
 using TormeVex.ProductGroups;
 using System.Data;
+using SchemaVersions = WeltaRia.DBSchemaVersions;
 
 #endregion
 
@@ -120,7 +121,7 @@ namespace WeltaRia.Data
 					{
 						if (ePKDataMethod == PKDataMethods.Database)
 						{
-							if (m_eCurrentSchemaVersion >= DBSchemaVersions.Sep2008To2010)
+							if (m_eCurrentSchemaVersion >= SchemaVersions.Sep2008To2010)
 							{
 								using (SqlCommand oWindowInfoCmd = new SqlCommand("dbo.GetMonikerAndWrapForWindow", PPlusConnection))
 								{
@@ -166,7 +167,7 @@ namespace WeltaRia.Data
 								// ObjectTypeID is only selected from Oct2005To2008 on, which is
 								// why reading it below is guarded by the same check.
 								string sSQLWindow = "select Moniker, WrapID";
-								if (m_eCurrentSchemaVersion >= DBSchemaVersions.Oct2005To2008)
+								if (m_eCurrentSchemaVersion >= SchemaVersions.Oct2005To2008)
 									sSQLWindow += ", ObjectTypeID";
 
 								sSQLWindow += " from windows with (NOLOCK) where windowid = @WindowID";
@@ -194,7 +195,7 @@ namespace WeltaRia.Data
 								if (wrapID != System.DBNull.Value)
 									oWindow.WrapID = (int)wrapID;
 
-								if (m_eCurrentSchemaVersion >= DBSchemaVersions.Oct2005To2008)
+								if (m_eCurrentSchemaVersion >= SchemaVersions.Oct2005To2008)
 								{
 									// wrapID is reused here to hold ObjectTypeID.
 									wrapID = row["ObjectTypeID"];
@@ -561,11 +562,11 @@ namespace WeltaRia.Data
                         // ObjectTypeID, FlankerCallSizeAvailability and the like below must be
                         // guarded by the same version check or the column lookup throws.
                         string sSQLWS = "select Moniker, DISPNAME, NAME, TreeID, Facing, Stackable, KeepGrowVisible, CenterStack, MullsDefineStandard"; // 4/17/2014 - MullsDefineStandard returns null in PG mode; but it shouldn't ever be NULL in the DB, but if there are lost transactions...
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Oct2005To2008)
+                        if (m_eCurrentSchemaVersion >= SchemaVersions.Oct2005To2008)
                         {
                             sSQLWS += ", ShapeID, ProductTypeID, SeriesID, ProductConfigurationID, BaseProductTypeID, ObjectTypeID";
                         }
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Dec2015To2016)
+                        if (m_eCurrentSchemaVersion >= SchemaVersions.Dec2015To2016)
                         {
                             sSQLWS += ", FlankerCallSizeAvailability";
                         }
@@ -607,7 +608,7 @@ namespace WeltaRia.Data
                                 oWindowSet.DisplayName = DataAccessStatic.Translate(dr["DISPNAME"].ToString(), TranslationTables.PPlusWindowSet, oWindowSet.WSID.ToString(), "DispName", m_bEnableTranslator, m_oTranslator);
                                 oWindowSet.Name = DataAccessStatic.Translate(dr["Name"].ToString(), TranslationTables.PPlusWindowSet, oWindowSet.WSID.ToString(), "Name", m_bEnableTranslator, m_oTranslator);
                                 oWindowSet.TreeID = (int)dr["TreeID"];
-                                if (m_eCurrentSchemaVersion >= DBSchemaVersions.Oct2005To2008)
+                                if (m_eCurrentSchemaVersion >= SchemaVersions.Oct2005To2008)
                                 {
                                     object val = dr["ProductConfigurationID"];
                                     if (val != System.DBNull.Value)
@@ -644,7 +645,7 @@ namespace WeltaRia.Data
                                 oWindowSet.Stackable = Convert.ToBoolean((int)dr["Stackable"]);
                                 oWindowSet.KeepGrowVisible = Convert.ToBoolean((int)dr["KeepGrowVisible"]);
                                 oWindowSet.AllowCenterStack = Convert.ToBoolean((int)dr["CenterStack"]);
-                                if (m_eCurrentSchemaVersion >= DBSchemaVersions.Dec2015To2016 && dr["FlankerCallSizeAvailability"] != DBNull.Value)
+                                if (m_eCurrentSchemaVersion >= SchemaVersions.Dec2015To2016 && dr["FlankerCallSizeAvailability"] != DBNull.Value)
                                 {
                                     oWindowSet.FlankerCallSizeAvailability = (FlankerCallSizeAvailability)Convert.ToByte(dr["FlankerCallSizeAvailability"]);
                                 }
@@ -662,7 +663,7 @@ namespace WeltaRia.Data
                                 // ExecuteScalar returns null when there is no row and DBNull when
                                 // the column is null; both leave AssociatedWID unset. Only the
                                 // first WID found is used.
-                                if (m_oAppConfig != null && m_oAppConfig.UseProductGroupDates && m_eCurrentSchemaVersion >= DBSchemaVersions.Jul2009To2010 && oWindowSet.ObjectType == WindowObjectTypes.Catalog)
+                                if (m_oAppConfig != null && m_oAppConfig.UseProductGroupDates && m_eCurrentSchemaVersion >= SchemaVersions.Jul2009To2010 && oWindowSet.ObjectType == WindowObjectTypes.Catalog)
                                 {
                                     #region AssociatedWindow
                                     sSQLWS = "select WID from WindowsToWindowSets with (NOLOCK) where WSID = @WindowSetID";

@@ -64,6 +64,8 @@ namespace WeltaRia.Data
         HeightRoundAll,
         InterpolateAll,
         /// <summary>The default of the local float lookups: width first, as the string and server lookups' default.</summary>
-        FIT = Width
+        FIT = Width,
+        /// <summary>140's float and string lookups' name of the width-first default (LookupDimAttr, LookupPricingDim).</summary>
+        WIDTH = Width
     }
 }

@@ -8,11 +8,13 @@ namespace WeltaRia
         SharedDB,
         PKDLLDataMethod,
         PKGeneratedQAMethod,
-        DB,
-        DLL,
-        Dimensions,
-        QuestionAnswer,
-        Unknown,
+        // 140's other pieces' names of the same two methods (GetWindow: DB and DLL; GetWindowGroup and
+        // GetMullWindowGroup: Dimensions and QuestionAnswer).
+        DB = PKDLLDataMethod,
+        DLL = PKGeneratedQAMethod,
+        Dimensions = PKDLLDataMethod,
+        QuestionAnswer = PKGeneratedQAMethod,
+        Unknown = PKGeneratedQAMethod + 5,
         OldWay,
         NewGeneratedMethod,
         PKGenerated,
