@@ -6,6 +6,10 @@ namespace ValmeVoTypes
         None,
         CallSize,
         FrameSize,
-        BlockSize
+        BlockSize,
+        // The dimensions step's names of the same kinds (106's BidSheetDimensionsStepViewModel).
+        Call_Size = CallSize,
+        Frame_Size = FrameSize,
+        Block_Size = BlockSize
     }
 }

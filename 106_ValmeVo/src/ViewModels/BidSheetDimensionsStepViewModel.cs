@@ -49,15 +49,15 @@ namespace ValmeVo.ViewModels
 
 						if (m_currentDimensionOption is BidSheetDimensionsStepCallSizeViewModel)
 						{
-							m_bidSheet.SelectedDimensionOption = DimensionOptionTypes.CallSize;
+							m_bidSheet.SelectedDimensionOption = DimensionOptionTypes.Call_Size;
 						}
 						else if (m_currentDimensionOption is BidSheetDimensionsStepFrameSizeViewModel)
 						{
-							m_bidSheet.SelectedDimensionOption = DimensionOptionTypes.FrameSize;
+							m_bidSheet.SelectedDimensionOption = DimensionOptionTypes.Frame_Size;
 						}
 						else if (m_currentDimensionOption is BidSheetDimensionsStepBlockSizeViewModel)
 						{
-							m_bidSheet.SelectedDimensionOption = DimensionOptionTypes.BlockSize;
+							m_bidSheet.SelectedDimensionOption = DimensionOptionTypes.Block_Size;
 						}
 					}
 
