@@ -178,7 +178,7 @@ namespace ZALDETIA.Autoloader
                 // The global data cache is checked only for non-internal users. The status text is
                 // shown only when the local data cache is off, because otherwise the lock step has
                 // already reported status.
-                if (oAutoloaderLib.GlobalDataCacheServerInfo.IsValid(false) && !oAutoloaderLib.InternalUser)
+                if (oAutoloaderLib.GlobalDataCacheServerInfo.IsValid(false) && !oAutoloaderLib.IsInternalUser)
                 {
                     globalDataCacheIsValid = oAutoloaderLib.IsGlobalDataCacheValid(appPath, PKFileList.Count, PKFileList.Version.ToString());
                     if (globalDataCacheIsValid && !oAutoloaderLib.DataCacheEnabled)
@@ -561,7 +561,7 @@ namespace ZALDETIA.Autoloader
 
 
 
-                if (oAutoloaderLib.GlobalDataCacheServerInfo.IsValid(false) && !oAutoloaderLib.InternalUser)
+                if (oAutoloaderLib.GlobalDataCacheServerInfo.IsValid(false) && !oAutoloaderLib.IsInternalUser)
                 {
                     // The global cache key is manifestPath plus the version folder, and the
                     // per-file global path below is built the same way.
