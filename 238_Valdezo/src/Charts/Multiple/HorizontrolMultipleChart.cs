@@ -17,6 +17,8 @@ using Valdezo.Glib.Drawing.Drawing3D;
 using Valdezo.Glib.Styles;
 using Valdezo.Charts.Line;
 using Valdezo.Utils.HitTest;
+using AxisScaleType = Valdezo.Glib.Axis.AxisScaleTypes;
+using MarkerTypes = Valdezo.Elements.Markers.MarkerType;
 
 namespace Valdezo.Charts.Multiple
 {
@@ -661,12 +663,12 @@ namespace Valdezo.Charts.Multiple
 				if (IsReal3D())
 				{
 					// In true 3D, Y holds one slot per series and Z holds the categories.
-					if (YAxisStyle.ScaleType == AxisScaleTypes.Automatic)
+					if (YAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
 					{
 						bottom = SeriesCount;
 						top = 0;
 					}
-					if (ZAxisStyle.ScaleType == AxisScaleTypes.Automatic)
+					if (ZAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
 					{
 						farZ = count - 1;
 						nearZ = 0;
@@ -678,14 +680,14 @@ namespace Valdezo.Charts.Multiple
 				}
 				else
 				{
-					if (XAxisStyle.ScaleType == AxisScaleTypes.Automatic)
+					if (XAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
 					{
 						right = (float)max;
 						left = (float)min;
 						autoScale = true;
 					}
 				
-					if (YAxisStyle.ScaleType == AxisScaleTypes.Automatic)
+					if (YAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
 					{
 						bottom = count - 1;
 						top = 0;
@@ -701,7 +703,7 @@ namespace Valdezo.Charts.Multiple
 				CategoryCount = (int)CurrentDataRange.Height + 1;
 				if (IsReal3D())
 				{
-					if (XAxisStyle.ScaleType == AxisScaleTypes.Automatic)
+					if (XAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
 						if (CurrentDataRange.Width > OriginalDataRange.Width)
 						{
 							right = OriginalDataRange.Right;
@@ -709,13 +711,13 @@ namespace Valdezo.Charts.Multiple
 							autoScale = true;
 						}
 					
-					if (YAxisStyle.ScaleType == AxisScaleTypes.Automatic)
+					if (YAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
 					{
 						bottom = SeriesCount;
 						top = 0;
 						autoScale = true;
 					}
-					if (ZAxisStyle.ScaleType == AxisScaleTypes.Automatic)
+					if (ZAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
 					{
 						farZ = (float)OriginalDataRange.Height;
 						nearZ = 0;
@@ -724,7 +726,7 @@ namespace Valdezo.Charts.Multiple
 				}
 				else
 				{	
-					if (YAxisStyle.ScaleType == AxisScaleTypes.Automatic)
+					if (YAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
 						if (CurrentDataRange.Height != OriginalDataRange.Height)
 						{
 							bottom = OriginalDataRange.Bottom;
@@ -735,7 +737,7 @@ namespace Valdezo.Charts.Multiple
 					{
 						// Stacked data resets X to 0..largest row total when X is auto-adjusted or
 						// when the current range has shrunk below the original.
-						if ((XAxisStyle.ScaleType == AxisScaleTypes.Automatic) || (CurrentDataRange.Width < OriginalDataRange.Width))
+						if ((XAxisStyle.ScaleType == AxisScaleType.AutoAdjust) || (CurrentDataRange.Width < OriginalDataRange.Width))
 						{
 							right = (float)singleStackedMax;
 							left = 0;
@@ -743,7 +745,7 @@ namespace Valdezo.Charts.Multiple
 						}
 					}
 					else
-						if (XAxisStyle.ScaleType == AxisScaleTypes.Automatic)
+						if (XAxisStyle.ScaleType == AxisScaleType.AutoAdjust)
 							if (CurrentDataRange.Width > OriginalDataRange.Width)
 							{
 								right = OriginalDataRange.Right;
@@ -1038,7 +1040,7 @@ namespace Valdezo.Charts.Multiple
 				// Markers are listed only in 2D views, the only views where Draw2DMarker draws
 				// them.
 				if ((BaseChartStyle.Series[i].ShowMarker == true) && IsView2D())
-					legend.MarkerType = BaseChartStyle.Series[i].MarkerType.ToString();
+					legend.MarkerType = ((MarkerTypes)BaseChartStyle.Series[i].MarkerType).ToString();
 
 				if (BaseChartStyle.Series[i].MultiColor == true)
 					legend.SymbolColors = BaseChartStyle.ColorPalette.Palettes;

@@ -6,5 +6,6 @@ using System.Drawing.Drawing2D;
 
 namespace Valdezo.Glib.Axis
 {
-	public enum AxisScaleTypes { Auto, Normal, Log, Percent, Unit, Class, None, Automatic = Auto }
+	// AutoAdjust: 238's HorizontrolMultipleChart's name of the automatic scale.
+	public enum AxisScaleTypes { Auto, Normal, Log, Percent, Unit, Class, None, Automatic = Auto, AutoAdjust = Auto }
 }
