@@ -10,6 +10,7 @@ using Valdezo.Glib;
 using Valdezo.Glib.Drawing;
 using Valdezo.Glib.Drawing.Drawing3D;
 using Valdezo.Glib.Axis.Label;
+using TickMarks = Valdezo.Glib.Axis.TickMark;
 
 #endregion
 
@@ -120,7 +121,7 @@ namespace Valdezo.Glib.Axis
 				xLabels = axisX.GenerateLabel();
 				if( xLabels != null ){
 					// Tick X
-					if( axisX.Style.MajorTickMark != TickMark.None ){
+					if( axisX.Style.MajorTickMark != TickMarks.None ){
 						if( axis ){
 							axisPen.Color = axisX.Style.Color;
 							for( i = 0 ; i < xLabels.Count ; i ++){
@@ -190,7 +191,7 @@ namespace Valdezo.Glib.Axis
 				yLabels = axisY.GenerateLabel();
 				if( yLabels != null ){
 					// Tick Y
-					if( axisY.Style.MajorTickMark != TickMark.None ){
+					if( axisY.Style.MajorTickMark != TickMarks.None ){
 						if( axis ){
 							axisPen.Color = axisY.Style.Color;
 							for( i = 0 ; i < yLabels.Count ; i ++){
@@ -259,7 +260,7 @@ namespace Valdezo.Glib.Axis
 				// Z 軸にそったラベルを作成
 				zLabels = axisZ.GenerateLabel();
 				if( zLabels != null ){
-					if( axisZ.Style.MajorTickMark != TickMark.None ){
+					if( axisZ.Style.MajorTickMark != TickMarks.None ){
 						if( axis ){
 							axisPen.Color = axisZ.Style.Color;
 							for( i = 0 ; i < zLabels.Count ; i ++){
@@ -342,7 +343,7 @@ namespace Valdezo.Glib.Axis
 			int i ;
 			// X Axis
 			if( axisX.Style.Visible ){
-				if( axisX.Style.MajorTickMark != TickMark.None ){
+				if( axisX.Style.MajorTickMark != TickMarks.None ){
 					// X軸にそったLabelを作成
 					threeDPen.Color = axisX.Style.Color;
 					xLabels = axisX.GenerateLabel();
@@ -364,7 +365,7 @@ namespace Valdezo.Glib.Axis
 			}
 			// Y Axis
 			if( axisY.Style.Visible ){
-				if( axisY.Style.MajorTickMark != TickMark.None ){
+				if( axisY.Style.MajorTickMark != TickMarks.None ){
 					// Y軸にそったLabelを作成
 					threeDPen.Color = axisY.Style.Color;
 					yLabels = axisY.GenerateLabel();
@@ -386,7 +387,7 @@ namespace Valdezo.Glib.Axis
 			}
 			// Z Axis
 			if( axisZ.Style.Visible ){
-				if( axisZ.Style.MajorTickMark != TickMark.None ){
+				if( axisZ.Style.MajorTickMark != TickMarks.None ){
 					// Z 軸にそったラベルを作成
 					threeDPen.Color = axisZ.Style.Color;
 					zLabels = axisZ.GenerateLabel();

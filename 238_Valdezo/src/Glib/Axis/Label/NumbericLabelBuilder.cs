@@ -1,5 +1,6 @@
 using System.Drawing;
 using Valdezo.Utils.Debug;
+using AxisType = Valdezo.Glib.Axis.AxisTypes;
 
 
 namespace Valdezo.Glib.Axis.Label
@@ -25,7 +26,7 @@ namespace Valdezo.Glib.Axis.Label
             if (start < 0 && stop > 0)	//for value, when start value is -
 			{
 				MDebug.Log(" (NumbericLabelBuilder) Two Side");
-				if(style.AxisType==AxisTypes.Horizontal)
+				if(style.AxisType==AxisType.X)
 					pos=new PointF(0,dataBound.Top);
 				else
 					pos=new PointF(dataBound.Left,0);
@@ -36,12 +37,12 @@ namespace Valdezo.Glib.Axis.Label
 				for(value=0;value<=stop;value+=increase)	//positive side
 				{
 					axisLabel.Add(new NumberItem(pos, value));
-					if(style.AxisType==AxisTypes.Horizontal)
+					if(style.AxisType==AxisType.X)
 						pos.X+=(float)increase;
 					else
 						pos.Y+=(float)increase;
 				}
-				if(style.AxisType==AxisTypes.Horizontal)
+				if(style.AxisType==AxisType.X)
 					pos=new PointF(-(float)increase,dataBound.Top);
 				else
 					pos=new PointF(dataBound.Left,-(float)increase);
@@ -51,7 +52,7 @@ namespace Valdezo.Glib.Axis.Label
 				for(value=-increase;value>=start;value-=increase)	//negative side
 				{
 					axisLabel.Add(new NumberItem(pos, value));
-					if(style.AxisType==AxisTypes.Horizontal)
+					if(style.AxisType==AxisType.X)
 						pos.X-=(float)increase;
 					else
 						pos.Y-=(float)increase;
@@ -60,7 +61,7 @@ namespace Valdezo.Glib.Axis.Label
 			else if (stop > 0)		//when start >0 && stop>0)
 			{
 				MDebug.Log(" (NumbericLabelBuilder) Positive one side");
-				if(style.AxisType==AxisTypes.Horizontal)
+				if(style.AxisType==AxisType.X)
 					pos=new PointF((float)start,dataBound.Top);
 				else
 					pos=new PointF(dataBound.Left, (float)start);
@@ -68,7 +69,7 @@ namespace Valdezo.Glib.Axis.Label
 				for(value=start; value<=stop; value+=increase)
 				{
 					axisLabel.Add(new NumberItem(pos, value));
-					if(style.AxisType==AxisTypes.Horizontal)
+					if(style.AxisType==AxisType.X)
 						pos.X+=(float)increase;
 					else
 						pos.Y+=(float)increase;
@@ -79,7 +80,7 @@ namespace Valdezo.Glib.Axis.Label
 				// Labels run from -increase down to stop and start is never read, so a range lying
 				// fully below zero is labelled from the top end next to zero.
 				MDebug.Log(" (NumbericLabelBuilder) Negative one side");
-				if(style.AxisType==AxisTypes.Horizontal)
+				if(style.AxisType==AxisType.X)
 					pos=new PointF(-(float)increase,dataBound.Top);
 				else
 					pos=new PointF(dataBound.Left,-(float)increase);
@@ -87,7 +88,7 @@ namespace Valdezo.Glib.Axis.Label
 				for(value=-increase;value>=stop;value-=increase)
 				{
 					axisLabel.Add(new NumberItem(pos, value));
-					if(style.AxisType==AxisTypes.Horizontal)
+					if(style.AxisType==AxisType.X)
 						pos.X-=(float)increase;
 					else
 						pos.Y-=(float)increase;
@@ -117,7 +118,7 @@ namespace Valdezo.Glib.Axis.Label
 				for (value = start; value <= stop; value += increase)
 				{
 					axisLabel.Add(new NumberItem(pos, value));
-					if (style.AxisType == AxisTypes.Horizontal)
+					if (style.AxisType == AxisType.X)
 						pos.X += (float)(increase / xScale);
 					else
 						pos.Y += (float)(increase / xScale);

@@ -1,6 +1,7 @@
 using System;
 using System.Text;
 using System.Drawing;
+using AxisType = Valdezo.Glib.Axis.AxisTypes;
 
 namespace Valdezo.Glib.Axis.Label
 {
@@ -79,7 +80,7 @@ namespace Valdezo.Glib.Axis.Label
 						value += 1;
 					else
 						value += (int)increase;
-					if (style.AxisType == AxisTypes.Horizontal)
+					if (style.AxisType == AxisType.X)
 						pos.X += increase;
 					else
 						pos.Y += increase;
