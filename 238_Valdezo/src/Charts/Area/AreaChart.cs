@@ -14,6 +14,7 @@ using Valdezo.Glib.Drawing.Drawing3D;
 using Valdezo.Elements;
 using Valdezo.Elements.Background;
 using Valdezo.Elements.Legend;
+using ScaleType = Valdezo.Glib.Axis.AxisScaleTypes;
 
 namespace Valdezo.Charts.Area
 {
@@ -605,7 +606,7 @@ namespace Valdezo.Charts.Area
                 Properties.Stacked = false;
             if (!IsReal3D())
             {
-                if ((int)this.YAxisStyle.ScaleType == (int)AxisScaleTypes.Unit)
+                if ((int)this.YAxisStyle.ScaleType == (int)ScaleType.Fixed)
                 {
                     if (Properties.Stacked)
                     {
@@ -633,7 +634,7 @@ namespace Valdezo.Charts.Area
                     Plot.WorldBound = CurrentDataRange;
                 }
             }
-            else if ((int)this.ZAxisStyle.ScaleType == (int)AxisScaleTypes.Unit)
+            else if ((int)this.ZAxisStyle.ScaleType == (int)ScaleType.Fixed)
             {
                 ZAxis.SetDataBound(maxWithoutStacked, minWithoutStacked);
                 this.CurrentZDataRange = new PointF(this.minWithoutStacked , this.maxWithoutStacked);

@@ -10,6 +10,7 @@ using Valdezo.Glib.Drawing;
 using Valdezo.Glib.Drawing.Drawing2D;
 using System.Windows.Forms;
 using Valdezo.Glib.Drawing.Drawing3D;
+using Label = Valdezo.Glib.Axis.Label;
 
 namespace Valdezo.Charts.Area{
 	/// <summary>
@@ -174,7 +175,7 @@ namespace Valdezo.Charts.Area{
 		protected override void Pre_AxisProperties(){
 			this.XAxis.StringLabelType = StringLabelTypes.Series;
 			this.XAxisStyle.MajorGrid.Visible = false;
-			this.YAxisStyle.LabelFormat.Format = Valdezo.Glib.Axis.Label.FormatType.Percent;
+			this.YAxisStyle.LabelFormat.Format = Label.FormatType.Percent;
 			// A multiplier of .01 turns the 0 to 100 axis values into 0 to 1 fractions, so the
 			// Percent format shows 50 as 50%.
 			this.YAxisStyle.LabelFormat.MultiNumber =  .01m;
@@ -186,14 +187,14 @@ namespace Valdezo.Charts.Area{
 		}
 
 		protected override void PreZAxis3D(){
-			this.ZAxisStyle.LabelFormat.Format = Valdezo.Glib.Axis.Label.FormatType.Percent;
+			this.ZAxisStyle.LabelFormat.Format = Label.FormatType.Percent;
 			this.ZAxisStyle.LabelFormat.MultiNumber = .01m;
 		}
 
 		protected override void PreAxis2D(RectangleF oldOrigin){
 			base.PreAxis2D(oldOrigin);
 			this.YAxis.LabelType = AxisLabelTypes.ValueLabel;
-			this.YAxisStyle.LabelFormat.Format = Valdezo.Glib.Axis.Label.FormatType.Percent;
+			this.YAxisStyle.LabelFormat.Format = Label.FormatType.Percent;
 			this.YAxisStyle.LabelFormat.MultiNumber =  .01m;
 			this.YAxisStyle.LabelStyle.Visible = true;
 		}

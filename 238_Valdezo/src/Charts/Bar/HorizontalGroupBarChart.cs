@@ -9,6 +9,7 @@ using Valdezo.Glib.Drawing;
 using Valdezo.Glib.Drawing.Drawing2D;
 using Valdezo.Glib.Drawing.Drawing3D;
 using Valdezo.Glib.Axis;
+using ScaleTypes = Valdezo.Glib.Axis.AxisScaleTypes;
 
 
 namespace Valdezo.Charts.Bar
@@ -67,7 +68,7 @@ namespace Valdezo.Charts.Bar
 				
 				// Range adjustment applies only to a linear X scale, but the dirty flag is cleared
 				// afterwards in every case.
-				if( XAxisStyle.ScaleType == AxisScaleTypes.Normal)
+				if( XAxisStyle.ScaleType == ScaleTypes.Linear)
 				{
 					if(Properties.Stacked)
 					{

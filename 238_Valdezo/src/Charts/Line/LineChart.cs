@@ -16,6 +16,7 @@ using Valdezo.Glib.Styles;
 using Valdezo.Glib.Drawing.Drawing3D;
 using Valdezo.Glib.Drawing.Drawing2D;
 using Valdezo.Utils.HitTest;
+using ScaleType = Valdezo.Glib.Axis.AxisScaleTypes;
 
 namespace Valdezo.Charts.Line
 {
@@ -343,7 +344,7 @@ namespace Valdezo.Charts.Line
 					SuspendLayout();
 					// Bounds are only adjusted for a linear Y scale. Other scale types keep their
 					// current range, but the dirty flag is still cleared.
-					if(this.YAxisStyle.ScaleType == AxisScaleTypes.Normal) 
+					if(this.YAxisStyle.ScaleType == ScaleType.Linear) 
 					{
 						if(Properties.Stacked) 
 						{
