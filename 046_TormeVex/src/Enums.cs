@@ -916,6 +916,11 @@ namespace TormeVex
         Delete,
         Add,
         Update,
+        // 163's favorites window's names of the same actions.
+        MyFavorites = MyFavorite,
+        AddFavorite = AddNewFavorite,
+        SaveFavorite = SaveAsFavorite,
+        UpdateFavorite = OverwriteFavorite,
     }
 
     public enum FaxDataParentIDTypes { Quotes = 0, MPInvoice = 1, MPPO = 2, Invoice = MPInvoice };

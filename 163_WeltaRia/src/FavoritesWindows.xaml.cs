@@ -80,7 +80,7 @@ namespace WeltaRia
 
         void m_ListFavoriteProductView_MyFavoriteSelected(object sender, System.Windows.Controls.SelectionChangedEventArgs e)
         {
-            if (m_UserAction == FavoriteActions.MyFavorite)
+            if (m_UserAction == FavoriteActions.MyFavorites)
             {
                 // Copy and Edit work on a single favorite, so they are disabled while more than
                 // one is selected.
@@ -98,7 +98,7 @@ namespace WeltaRia
 
             // In overwrite mode, selecting a target copies its name into txtName, so the overwrite
             // name check passes by default.
-            if (m_UserAction == FavoriteActions.OverwriteFavorite)
+            if (m_UserAction == FavoriteActions.UpdateFavorite)
             {
                 if (m_ListFavoriteProductView.lvLineItems.SelectedItem != null)
                 {
@@ -126,7 +126,7 @@ namespace WeltaRia
             btnConfigureUnit.ToolTip = string.Format(BraberenQuoteControlsResources.Strings.ConfigureTheUnitForYourFavorite, m_oAppObject.AppConfig.MyFavoritesNameSingular);
             btnSave.Content = BraberenQuoteControlsResources.Strings.SaveShortcutKey;
 
-            if (m_UserAction == FavoriteActions.MyFavorite)
+            if (m_UserAction == FavoriteActions.MyFavorites)
             {
                 btnCancel.Content = BraberenQuoteControlsResources.Strings.CloseShortcutKey;
             }
@@ -144,7 +144,7 @@ namespace WeltaRia
         public void InitializedMyFavorite(Guid userID, bool isLocalDateUpToDate)
         {
             // Only the user action and the local-data flag are stored. userID is not used.
-            m_UserAction = FavoriteActions.MyFavorite;
+            m_UserAction = FavoriteActions.MyFavorites;
             m_IsLocalDataUpTodate = isLocalDateUpToDate;
         }
 
@@ -152,8 +152,8 @@ namespace WeltaRia
         {
             // The user and default client are filled in here, so the new favorite starts with the
             // user's default client.
-            oFavorite.UserAction = FavoriteActions.AddNewFavorite;
-            m_UserAction = FavoriteActions.AddNewFavorite;
+            oFavorite.UserAction = FavoriteActions.AddFavorite;
+            m_UserAction = FavoriteActions.AddFavorite;
             m_oFavorite = oFavorite;
             m_oFavorite.UserID = m_oAppObject.User.UserID;
             m_oFavorite.ClientID = m_oAppObject.User.ClientDefaultID;
@@ -181,8 +181,8 @@ namespace WeltaRia
 
         public void InitializedSaveFavorite(Favorite oFavorite)
         {
-            oFavorite.UserAction = FavoriteActions.SaveAsFavorite;
-            m_UserAction = FavoriteActions.SaveAsFavorite;
+            oFavorite.UserAction = FavoriteActions.SaveFavorite;
+            m_UserAction = FavoriteActions.SaveFavorite;
             m_oFavorite = oFavorite;
         }
 
@@ -216,7 +216,7 @@ namespace WeltaRia
             //we want to ensure that the label is always the one that is designated by the user
             lblClient.Content = string.Format(BraberenQuoteControlsResources.Strings.PrimaryClient, m_oAppObject.AppConfig.SystemNameClientSingular);
 
-            if (m_UserAction == FavoriteActions.EditFavorite || m_UserAction == FavoriteActions.SaveAsFavorite || m_UserAction == FavoriteActions.AddNewFavorite || m_UserAction == FavoriteActions.CopyFavorite)
+            if (m_UserAction == FavoriteActions.EditFavorite || m_UserAction == FavoriteActions.SaveFavorite || m_UserAction == FavoriteActions.AddFavorite || m_UserAction == FavoriteActions.CopyFavorite)
             {
                 // This fills m_UserClients by ref. It is read by the client-search check further
                 // down.
@@ -235,7 +235,7 @@ namespace WeltaRia
                 txtClient.Text = m_oFavorite.ClientName;
                 txtName.Text = m_oFavorite.Name;
 
-                if (m_UserAction == FavoriteActions.SaveAsFavorite || m_UserAction == FavoriteActions.CopyFavorite)
+                if (m_UserAction == FavoriteActions.SaveFavorite || m_UserAction == FavoriteActions.CopyFavorite)
                 {
                     //these are both ways to create a new Favorite, however one option wants to preselect the line item the user wants to copy first.
                     this.Title = string.Format(BraberenQuoteControlsResources.Strings.SaveAsFavorite, m_oAppObject.AppConfig.MyFavoritesNameSingular);
@@ -252,7 +252,7 @@ namespace WeltaRia
                     this.Title = string.Format(BraberenQuoteControlsResources.Strings.EditFavoriteTitle, m_oAppObject.AppConfig.MyFavoritesNameSingular);
                     RadioButtonPanel.Visibility = Visibility.Collapsed;
                 }//End else if
-                else if (m_UserAction == FavoriteActions.AddNewFavorite)
+                else if (m_UserAction == FavoriteActions.AddFavorite)
                 {
                     this.Title = string.Format(BraberenQuoteControlsResources.Strings.AddNewFavoriteTitle, m_oAppObject.AppConfig.MyFavoritesNameSingular);
                     //Remove Save as and Overwrite Radio option Panel
@@ -268,7 +268,7 @@ namespace WeltaRia
                     btnClientSearch.IsEnabled = false;
                 }
             }//End if
-            else if (m_UserAction == FavoriteActions.MyFavorite)
+            else if (m_UserAction == FavoriteActions.MyFavorites)
             {
                 LoadAllFavorites();
                 this.Title = m_oAppObject.AppConfig.MyFavoritesName;
@@ -449,8 +449,8 @@ namespace WeltaRia
         {
             if (radSaveAs.IsChecked == true)
             {
-                m_UserAction = FavoriteActions.SaveAsFavorite;
-                m_oFavorite.UserAction = FavoriteActions.SaveAsFavorite;
+                m_UserAction = FavoriteActions.SaveFavorite;
+                m_oFavorite.UserAction = FavoriteActions.SaveFavorite;
                 UserControlPanel.Children.Clear();
                 UserControlPanel.Children.Add(m_FavoriteProductView);
                 m_ListFavoriteProductView.DisableDoubleClick = false;
@@ -463,8 +463,8 @@ namespace WeltaRia
             {
                 // Overwrite targets exactly one favorite, so multi-select is turned off.
                 m_ListFavoriteProductView.lvLineItems.SelectionMode = SelectionMode.Single;
-                m_UserAction = FavoriteActions.OverwriteFavorite;
-                m_oFavorite.UserAction = FavoriteActions.OverwriteFavorite;
+                m_UserAction = FavoriteActions.UpdateFavorite;
+                m_oFavorite.UserAction = FavoriteActions.UpdateFavorite;
                 LoadAllFavorites();
                 // Double-click is turned off while the list is used only to choose an overwrite
                 // target.
@@ -560,7 +560,7 @@ namespace WeltaRia
             TormeVex.Quotation.clsLineItemMaster oLineItemMaster = new TormeVex.Quotation.clsLineItemMaster();
 
             //New Mode set default values
-            if (m_UserAction == FavoriteActions.AddNewFavorite && m_oFavorite.LineItemMaster == null)
+            if (m_UserAction == FavoriteActions.AddFavorite && m_oFavorite.LineItemMaster == null)
             {
                 oLineItemMaster.ProductKnowledgeVer = oConfiguratorStruct.PKVersion;
                 oLineItemMaster.ConfiguratorID = oConfiguratorStruct.ConfiguratorID;
@@ -600,7 +600,7 @@ namespace WeltaRia
             callConfigurator.ParentWindowHandle = new System.Windows.Interop.WindowInteropHelper(this).Handle;
             callConfigurator.UseLatestPK = true;
 
-            if (m_UserAction == FavoriteActions.AddNewFavorite && m_oFavorite.LineItemMaster == null)
+            if (m_UserAction == FavoriteActions.AddFavorite && m_oFavorite.LineItemMaster == null)
             {
                 CallConfiguratorNewParams ccParams = new CallConfiguratorNewParams();
                 ccParams.LineItemMaster = oLineItemMaster;
@@ -717,7 +717,7 @@ namespace WeltaRia
 
             // When overwriting, reusing the name of the selected target favorite is allowed, since
             // that record is the one being replaced.
-            if (m_UserAction == FavoriteActions.OverwriteFavorite && m_ListFavoriteProductView.lvLineItems.SelectedItem != null && ((Favorite)m_ListFavoriteProductView.lvLineItems.SelectedItem).Name.ToLower() == txtName.Text.ToLower())
+            if (m_UserAction == FavoriteActions.UpdateFavorite && m_ListFavoriteProductView.lvLineItems.SelectedItem != null && ((Favorite)m_ListFavoriteProductView.lvLineItems.SelectedItem).Name.ToLower() == txtName.Text.ToLower())
             {
                 isUnique = true;
             }
@@ -894,7 +894,7 @@ namespace WeltaRia
 
                                     // if we are doing an action of update (so they chose overwrite) or if we are at max favorites (and will be automatically overwriting)
                                     // then the name in the overwrite part needs to be correct
-                                    if (m_UserAction == FavoriteActions.OverwriteFavorite || m_iAvalilableFavorites <= 0)
+                                    if (m_UserAction == FavoriteActions.UpdateFavorite || m_iAvalilableFavorites <= 0)
                                     {
                                         if (m_UserAction != FavoriteActions.EditFavorite)
                                         {
@@ -912,7 +912,7 @@ namespace WeltaRia
                                                 }
                                                 //need to set update mode to update in case they chose to add a new favorite but chose the option to overwrite or ended up with max reached. In both cases, they TRIED to add when
                                                 //a max favorite was reached, and we are asking if they actually want to overwrite.
-                                                m_oFavorite.UserAction = FavoriteActions.OverwriteFavorite;
+                                                m_oFavorite.UserAction = FavoriteActions.UpdateFavorite;
                                                 isValidToProceed = true;
 
                                             }
