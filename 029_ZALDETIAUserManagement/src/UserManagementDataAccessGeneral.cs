@@ -1329,7 +1329,7 @@ namespace ZALDETIA.UserManagement
                 {
                    if (twoStepCompanies.Count > 0)
                     {
-                        string twoStepCompanyIDs = twoStepCompanies.GetTwoStepCompanyIDsForSQL(DataProviderType.SqlServer);
+                        string twoStepCompanyIDs = twoStepCompanies.GetTwoStepCompanyIDsForSQL(DataProviderType.MSSQLServer);
                         // The company IDs are formatted into the SQL text, not passed as
                         // parameters.
                         sb.AppendFormat(userRetrievalSqlWithTwoStepCompaniesFormat, twoStepCompanyIDs);
@@ -2466,8 +2466,8 @@ namespace ZALDETIA.UserManagement
                 {
                     ((ARemoteDataAccessSQL)g_RemoteDataAccessSQL).DeleteClientPreferences(ClientID);
                     //client preferences are empty so the client discount codes need to go too
-                    ((ARemoteDataAccessSQL)g_RemoteDataAccessSQL).DeleteClientDiscountCodes(ClientID, DiscountCodesContext.DiscountCodes);
-                    ((ARemoteDataAccessSQL)g_RemoteDataAccessSQL).DeleteClientDiscountCodes(ClientID, DiscountCodesContext.CustomerListPriceCodes);
+                    ((ARemoteDataAccessSQL)g_RemoteDataAccessSQL).DeleteClientDiscountCodes(ClientID, DiscountCodesContext.Normal);
+                    ((ARemoteDataAccessSQL)g_RemoteDataAccessSQL).DeleteClientDiscountCodes(ClientID, DiscountCodesContext.MAS);
                 }
             }
         }

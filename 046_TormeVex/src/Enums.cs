@@ -620,7 +620,9 @@ namespace TormeVex
     {
         VisibleAndEnabled,
         NotVisible,
-        VisibleAndDisabled
+        VisibleAndDisabled,
+        // 194's contacts control's name of the same state.
+        VisibleDisabled = VisibleAndDisabled
     }
 
     public enum CreditCardTypes
@@ -708,6 +710,7 @@ namespace TormeVex
         MSSQL = SqlServer,
         MsSqlServer = SqlServer,
         MySql = MySQL,
+        MSSQLServer = SqlServer,
     }
 
     public enum DealerClientType
@@ -770,6 +773,9 @@ namespace TormeVex
         CustomerList,
         DiscountCode,
         DiscountCodesAndPriceMatrixCodes,
+        // 029's user management's names of the discount and customer list price codes.
+        Normal = DiscountCodes,
+        MAS = CustomerListPriceCodes,
     }
     
     public enum DiscountTypes { None = 1, Days = 2, Date = 3, EOM = 4 };

@@ -19,5 +19,7 @@ namespace TormeVex
         ProductTreeNode = TreeNode,
         RetailProductCategoryAnswer = RetailProductCategory,
         SeriesFamilyAnswer = SeriesFamily,
+        // 140's server tree load's name of the retail categories' root.
+        RetailCategories = RetailProductCategory,
     }
 }

@@ -834,7 +834,7 @@ namespace WeltaRia.Data
                             // A NULL DisplayName makes GetString throw.
                             rootNode.Name = rdr.GetString(1);
 
-                            rootNode.SetTreeType(InTreeTypes.RetailProductCategory);
+                            rootNode.SetTreeType(InTreeTypes.RetailCategories);
 
                             productCategories.Add(rootNode);
                         }

@@ -768,7 +768,7 @@ namespace ZALDETIA.Contacts
                     this.ClientsVisible = m_oAppObject.AppConfig.UseServerContacts && m_oAppObject.User.ValidateSecurity("UseServerContacts") && m_oAppObject.User.ValidateSecurity("ShowClientsForContacts");
 
                     if (m_oAppObject.AppConfig.DisableIntegrationIDOffline)
-                        shippingControl1.ShowIntegrationID = ControlStateEnum.VisibleAndDisabled;
+                        shippingControl1.ShowIntegrationID = ControlStateEnum.VisibleDisabled;
 
                     if (!String.IsNullOrEmpty(m_oAppObject.AppConfig.ContactsShippingTabName))
                     {
