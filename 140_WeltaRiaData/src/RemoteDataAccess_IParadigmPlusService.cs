@@ -11,6 +11,7 @@ using TormeVex;
 using TormeVex.ProductGroups;
 using System.Data;
 using SchemaVersions = WeltaRia.DBSchemaVersions;
+using Dimensions = WeltaRia.DimensionList;
 
 #endregion
 
@@ -210,7 +211,7 @@ namespace WeltaRia.Data
 							//GenericBusRule, 9/26/2003: added translateQuestions
 							DataAccessStatic.LoadWindowQuestions(oWindow, PPlusConnection, m_eCurrentSchemaVersion, m_bEnableTranslator, m_oTranslator, true, m_oAppConfig);
 
-							DimensionList oDimensions = this.GetWindowDimensions(oWindow.WID, m_iWSID, PPlusConnection);
+							Dimensions oDimensions = this.GetWindowDimensions(oWindow.WID, m_iWSID, PPlusConnection);
 							oWindow.Dimensions = oDimensions;
 							
 							oWindow.SystemSettings = GetWindowSystemSettings(WID, PPlusConnection);
@@ -699,7 +700,7 @@ namespace WeltaRia.Data
                                 if (ePKDataMethod == PKDataMethods.Database)
                                 {
                                     // Dimensions
-                                    DimensionList oDimensions = GetWindowSetDimensions(oWindowSet.WSID, conn);
+                                    Dimensions oDimensions = GetWindowSetDimensions(oWindowSet.WSID, conn);
                                     oWindowSet.Dimensions = oDimensions;
 
                                     oWindowSet.LayoutQuestions = DataAccessStatic.GetWindowSetLayoutQuestions(oWindowSet.WSID, m_eCurrentSchemaVersion, true, null, m_bEnableTranslator, m_oTranslator, conn, m_oAppConfig);

@@ -15,6 +15,7 @@ using TormeVex.Quotation;
 using TormeVex.Scheduling;
 using MindFusion.Scheduling;
 using MindFusion.Scheduling.WinForms;
+using ResourceSchedulingLineNoteFields = ZALDETIA.ApplicationConfiguration.ResourceSchedulingAppointmentNoteFields;
 
 namespace ResourceSchedulingDataAccess
 {
@@ -1758,7 +1759,7 @@ namespace ResourceSchedulingDataAccess
                         // Quote notes are requested when any appointment note field is configured
                         // or when any note config is visible at the quote level.
                         oCmd.Parameters.AddWithValue("@IncludeQuoteNotes", (this.m_oConfig.QuoteNoteFieldsForAppointments != ResourceSchedulingAppointmentNoteFields.None || (this.m_oConfig.QuoteNoteConfigs != null && this.m_oConfig.QuoteNoteConfigs.Any(NoteConfig => NoteConfig.VisibleAtQuoteLevel))));
-                        oCmd.Parameters.AddWithValue("@IncludeLineNotes", (this.m_oConfig.LineNoteFieldsForAppointments != ResourceSchedulingAppointmentNoteFields.None));
+                        oCmd.Parameters.AddWithValue("@IncludeLineNotes", (this.m_oConfig.LineNoteFieldsForAppointments != ResourceSchedulingLineNoteFields.None));
 
                         using (SqlDataAdapter oData = new SqlDataAdapter(oCmd))
                         {
