@@ -17,6 +17,8 @@ using IDataReader = System.Data.IDataReader;
 using IDataRecord = System.Data.IDataRecord;
 using CommandType = System.Data.CommandType;
 using DbType = System.Data.DbType;
+using User = ZALDETIA.User;
+using ParadigmPlus = WeltaRia;
 
 namespace WeltaRia.Data {
     internal partial class DataAccessStatic {
@@ -32,13 +34,13 @@ namespace WeltaRia.Data {
             string securityXML,
             OnDemandConnection connection,
             CommonLibrary.DataProviderType? localDataProviderType,
-            WeltaRia.DBSchemaVersions schemaVersion,
+            ParadigmPlus.DBSchemaVersions schemaVersion,
             ParadigmPlusAppConfig appConfig,
             LinkedObjectsForProductGroupsFlags usedProductGroupObjectFilterTypes,
             clsProductGroupsHelper productGroupHelper,
             Hashtable productGroups,
             ClientInfo client,
-            clsUser user,
+            User.clsUser user,
             WebConfiguratorContext currentContext,
             string businessSegmentCode,
             Int32 brandID,
@@ -535,7 +537,7 @@ namespace WeltaRia.Data {
             OnDemandConnection connection,
             CommonLibrary.DataProviderType? localDataProviderType,
             ClientInfo client,
-            clsUser user,
+            User.clsUser user,
             WebConfiguratorContext currentContext,
             DBSchemaVersions schemaVersion,
             FENMEROObjectCache cache,

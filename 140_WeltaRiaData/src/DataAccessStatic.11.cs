@@ -15,6 +15,7 @@ using System.Linq;
 using System.Runtime.Caching;
 using System.Text;
 using System.Xml;
+using User = ZALDETIA.User;
 
 namespace WeltaRia.Data
 {
@@ -237,7 +238,7 @@ namespace WeltaRia.Data
                                                  bool RemoteMode,
                                                  DBSchemaVersions dbSchema,
                                                  ClientInfo Client,
-                                                 clsUser user,
+                                                 User.clsUser user,
                                                  WebConfiguratorContext currentContext,
                                                  ref HashSet<int> lFilteredWindowsCache,
                                                  CentralizedProductFilterRuleSet cpfrSet,
@@ -311,7 +312,7 @@ namespace WeltaRia.Data
 
         internal static WindowSetImagesList GetWindowSetImages(int treeID, HashSet<int> restrictToWindowSetIDs, bool loadIcon, string securityXML,
             DataProviderType? localDataProviderType, OnDemandConnection connection, ParadigmPlusAppConfig appConfig, LinkedObjectsForProductGroupsFlags usedProductGroupObjectFilterTypes,
-            clsProductGroupsHelper productGroupHelper, Hashtable productGroups, ClientInfo client, clsUser user, WebConfiguratorContext currentContext, string businessSegmentCode,
+            clsProductGroupsHelper productGroupHelper, Hashtable productGroups, ClientInfo client, User.clsUser user, WebConfiguratorContext currentContext, string businessSegmentCode,
             int brandID, bool enableTranslator, Translator translator, DBSchemaVersions dbSchema, ref HashSet<int> filteredWindowsCache,
             CentralizedProductFilterRuleSet cpfrSet, FENMEROObjectCache cache, DataAccessCacheTimeToLiveSettings cacheSettings)
         {
@@ -510,7 +511,7 @@ namespace WeltaRia.Data
         }
 
         internal static void AddWindowSets(NormalTreeNode parent, HashSet<int> restrictToWindowSetIDs, ParadigmPlusAppConfig appConfig, LinkedObjectsForProductGroupsFlags usedProductGroupObjectFilterTypes,
-            int BrandID, clsProductGroupsHelper productGroupHelper, Hashtable productGroups, ClientInfo client, clsUser user, WebConfiguratorContext currentContext,
+            int BrandID, clsProductGroupsHelper productGroupHelper, Hashtable productGroups, ClientInfo client, User.clsUser user, WebConfiguratorContext currentContext,
             string businessSegmentCode, string securityXML, DataProviderType? localDataProviderType, OnDemandConnection connection,
             bool enableTranslator, Translator translator, DBSchemaVersions dbSchema, ref HashSet<int> filteredWindowsCache,
             CentralizedProductFilterRuleSet cpfrSet, FENMEROObjectCache cache, DataAccessCacheTimeToLiveSettings cacheSettings)

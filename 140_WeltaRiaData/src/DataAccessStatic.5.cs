@@ -11,6 +11,7 @@ using ZALDETIA.LocalDataAccess;
 using WeltaRia;
 using WeltaRia.Data.Cache;
 using AttributesTableFormat = WeltaRia.AttributesTableFormat;
+using ParadigmPlus = WeltaRia;
 
 namespace WeltaRia.Data
 {
@@ -122,7 +123,7 @@ namespace WeltaRia.Data
             DBSchemaVersions SchemaVersion,
             OnDemandConnection OnDemandConnection,
             bool EnableTranslator,
-            WeltaRia.Translator Translator,
+            ParadigmPlus.Translator Translator,
             clsProductGroupsHelper ProductGroupHelper,
             Guid ClientID,
             string BusinessSegmentCode,
@@ -367,7 +368,7 @@ namespace WeltaRia.Data
             bool RemoteMode,
             OnDemandConnection OnDemandConnection,
             bool EnableTranslator,
-            WeltaRia.Translator Translator,
+            ParadigmPlus.Translator Translator,
             ConfigNameValue ConfigNameValues,
             string UserSecurityXML,
             ClientInfo ClientInfo,

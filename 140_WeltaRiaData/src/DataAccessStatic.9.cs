@@ -5,6 +5,7 @@ using System.Data;
 
 using TormeVex;
 using ZALDETIA.LocalDataAccess;
+using ParadigmPlus = WeltaRia;
 
 namespace WeltaRia.Data
 {
@@ -108,7 +109,7 @@ namespace WeltaRia.Data
 					// cannot escape the AND chain. Selecting None also matches rows where
 					// ProductConfigurationID is NULL, and None's own value stays in the IN list.
 					sql += "(";
-					if (ProductConfigurations.Contains(WeltaRia.ProductConfigurations.None))
+					if (ProductConfigurations.Contains(ParadigmPlus.ProductConfigurations.None))
 					{
 						sql += "ProductConfigurationID IS NULL OR ";
 					}

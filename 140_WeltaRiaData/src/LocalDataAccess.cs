@@ -20,6 +20,7 @@ using RaptorDB;
 using System.Data.Common;
 using CommonLibrary = TormeVex;
 using Expr = System.Linq.Expressions;
+using User = ZALDETIA.User;
 
 
 namespace WeltaRia.Data
@@ -577,7 +578,7 @@ namespace WeltaRia.Data
             , CommonLibrary.Preferences.clsPreferencesList preferences
             , string BrabeRenDB, string SecurityXML
             , IASIClassFactory oClassFactory
-            , ZALDETIA.User.clsUser UserObject
+            , User.clsUser UserObject
             , TormeVex.ClientInfo clientinfo
             , TormeVex.ParadigmPerformanceList paradigmPerformanceList
             , WeltaRia.PKDataMethods PKDataMethod
@@ -883,7 +884,7 @@ namespace WeltaRia.Data
         public bool CreatingPKCache { get; set; }
 
         private IASIClassFactory moClassFactory;
-        private ZALDETIA.User.clsUser oUser;
+        private User.clsUser oUser;
 
         #region Pricing Engine Cache Members
         private Dictionary<string, string> m_oDimAttrBestFitCache;
