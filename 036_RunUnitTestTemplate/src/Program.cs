@@ -554,7 +554,7 @@ namespace RunUnitTestTemplate
                 // type, whatever is stored in the template.
                 oUnitTestTemplate.Remote = false;
                 oUnitTestTemplate.CompiledPKDLLType = CompiledPKDLLTypes.Debug;
-                oUnitTestTemplate.DataAccessType = LocalDataAccessTypes.OLEDB;
+                oUnitTestTemplate.DataAccessType = LocalDataAccessTypes.MSAccess;
                 oUnitTestTemplate.UserClientQuote = new PreloadedUserClientQuote();
                 // Today's date is passed to the preloaded user, client and quote data, so
                 // date-dependent pricing reflects the day of the run.
@@ -816,12 +816,12 @@ namespace RunUnitTestTemplate
         private static bool CreateLocalDatabase(EditorAppObject oEditorAppObject, string DevDatabaseConnectionString, PublishNewVersion PublishNewVersionObject)
         {
             DataProviderType providerType = DataProviderType.OleDb;
-            LocalDataAccessTypes localDataAccessType = LocalDataAccessTypes.OLEDB;
+            LocalDataAccessTypes localDataAccessType = LocalDataAccessTypes.MSAccess;
 
             if (oEditorAppObject.DataAccess.IsSqlLiteEnabled())
             {
                 providerType = DataProviderType.SQLite;
-                localDataAccessType = LocalDataAccessTypes.OLEDB;
+                localDataAccessType = LocalDataAccessTypes.SqlLite;
             }
 
             PublishPKInfoByBrand publishData = new PublishPKInfoByBrand();

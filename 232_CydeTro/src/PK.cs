@@ -43,7 +43,7 @@ namespace CydeTro
             crateConfigurator.PKPath = sPath;
             crateConfigurator.DebugMode = false;
             crateConfigurator.PKVersionNumber = oWDConfiguratorStruct.PKVersion;
-            crateConfigurator.LocalDataAccessType = WeltaRia.LocalDataAccessTypes.OLEDB;
+            crateConfigurator.LocalDataAccessType = WeltaRia.LocalDataAccessTypes.SQLite;
             ((WindowAndDoorConfigurator)crateConfigurator).CurrentBrandID = BrandID;
 
 

@@ -6,5 +6,11 @@ namespace WeltaRia
         ADONET,
         OLEDB,
         PPDataAccess,
+        // The callers' other names of the local file database (036's unit test template: MSAccess, SqlLite;
+        // 232's charges and PK: DataAccess, SQLite).
+        MSAccess = OLEDB,
+        SqlLite = OLEDB,
+        DataAccess = OLEDB,
+        SQLite = OLEDB,
     }
 }

@@ -162,7 +162,7 @@ namespace CydeTro.Charges {
                 cwd.PKPath = OperatingPath;
                 cwd.DebugMode = false;
                 cwd.PKVersionNumber = cs.PKVersion;
-                cwd.LocalDataAccessType = LocalDataAccessTypes.OLEDB;
+                cwd.LocalDataAccessType = LocalDataAccessTypes.DataAccess;
                 cwd.NextMinorLineNumber = Quote.NextLineItemNumber;
                 cwd.PricingVersion = (PricingVersions)Quote.GetSpecialHeaderDataInt("PricingVersion");
                 cwd.TestMode = Quote.GetSpecialHeaderDataBool("TestMode");
