@@ -586,7 +586,7 @@ namespace BrataTec
                 try
                 {
                     if (m_oAppObject.RemoteDataAccess.DoGetHashCodesForLineItemMasters(ref hashcodes, m_oAppObject.User.MachineID,
-                                                                                       m_oAppObject.User.UserID, childQuote.QuotationID) == WeltaRia.WebCommon.ReturnCodes.Success)
+                                                                                       m_oAppObject.User.UserID, childQuote.QuotationID) == WeltaRia.WebCommon.ReturnCodes.Satisfactory)
                     {
                         string orderData = string.Empty;
                         m_oAppObject.RemoteDataAccess.DoOrder(childQuote, ref orderData, hashcodes, Guid.Empty, true);

@@ -42,5 +42,7 @@ namespace WeltaRia.WebCommon
         KeyExchangeSuccess = Success,
         SUCCESSFUL = Success,
         Succeeded = Success,
+        // 166's service order form's name of a successful hash code check.
+        Satisfactory = Success,
     }
 }
