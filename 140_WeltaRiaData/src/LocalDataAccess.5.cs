@@ -6,6 +6,7 @@ using System.Linq;
 using TormeVex;
 using ZALDETIA.LocalDataAccess;
 using SchemaVersions = WeltaRia.DBSchemaVersions;
+using PKError = ZALDETIA.PKError;
 
 namespace WeltaRia.Data
 {
@@ -507,7 +508,7 @@ namespace WeltaRia.Data
                     {
                         // Errors that PKError reports as handled come from an empty windowset.
                         // They are allowed through, and the windowset is returned uninitialized.
-                        if (ZALDETIA.PKError.clsPKError.HandleError(ex))
+                        if (PKError.clsPKError.HandleError(ex))
                         {
                             //This happens when the windowset is empty, so we are ignoring it - the net addedge will have to handle the possibility it wasn't initialized
                             //This happens if there are no windows in the windowset.  Ignore it.
