@@ -620,7 +620,9 @@ namespace TormeVex
     {
         VisibleAndEnabled,
         NotVisible,
-        VisibleAndDisabled
+        VisibleAndDisabled,
+        // 194's contacts control's name of the same state.
+        VisibleDisabled = VisibleAndDisabled
     }
 
     public enum CreditCardTypes
@@ -696,6 +698,19 @@ namespace TormeVex
         MySQL,
         Microsoft = OleDb,
         Sqlite = SQLite,
+        // 140's data access pieces' names of the same providers.
+        MSAccess = OleDb,
+        MDB = OleDb,
+        OLEDB = OleDb,
+        SqLite = SQLite,
+        SQLiteServer = SQLite,
+        SqlCe = SQLCE,
+        SqlServerCe = SQLCE,
+        SqlServerCE = SQLCE,
+        MSSQL = SqlServer,
+        MsSqlServer = SqlServer,
+        MySql = MySQL,
+        MSSQLServer = SqlServer,
     }
 
     public enum DealerClientType
@@ -758,6 +773,9 @@ namespace TormeVex
         CustomerList,
         DiscountCode,
         DiscountCodesAndPriceMatrixCodes,
+        // 029's user management's names of the discount and customer list price codes.
+        Normal = DiscountCodes,
+        MAS = CustomerListPriceCodes,
     }
     
     public enum DiscountTypes { None = 1, Days = 2, Date = 3, EOM = 4 };
@@ -904,6 +922,11 @@ namespace TormeVex
         Delete,
         Add,
         Update,
+        // 163's favorites window's names of the same actions.
+        MyFavorites = MyFavorite,
+        AddFavorite = AddNewFavorite,
+        SaveFavorite = SaveAsFavorite,
+        UpdateFavorite = OverwriteFavorite,
     }
 
     public enum FaxDataParentIDTypes { Quotes = 0, MPInvoice = 1, MPPO = 2, Invoice = MPInvoice };

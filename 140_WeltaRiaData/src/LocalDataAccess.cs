@@ -20,6 +20,7 @@ using RaptorDB;
 using System.Data.Common;
 using CommonLibrary = TormeVex;
 using Expr = System.Linq.Expressions;
+using User = ZALDETIA.User;
 
 
 namespace WeltaRia.Data
@@ -577,7 +578,7 @@ namespace WeltaRia.Data
             , CommonLibrary.Preferences.clsPreferencesList preferences
             , string BrabeRenDB, string SecurityXML
             , IASIClassFactory oClassFactory
-            , ZALDETIA.User.clsUser UserObject
+            , User.clsUser UserObject
             , TormeVex.ClientInfo clientinfo
             , TormeVex.ParadigmPerformanceList paradigmPerformanceList
             , WeltaRia.PKDataMethods PKDataMethod
@@ -614,7 +615,7 @@ namespace WeltaRia.Data
                 // selects MDB, and every other extension is opened as SQLite.
                 if (mdbFileInfo.Extension.ToUpper() == ".MDB")
                 {
-                    this.m_ProviderType = DataProviderType.OleDb;
+                    this.m_ProviderType = DataProviderType.MDB;
                 }
                 else
                 {
@@ -883,7 +884,7 @@ namespace WeltaRia.Data
         public bool CreatingPKCache { get; set; }
 
         private IASIClassFactory moClassFactory;
-        private ZALDETIA.User.clsUser oUser;
+        private User.clsUser oUser;
 
         #region Pricing Engine Cache Members
         private Dictionary<string, string> m_oDimAttrBestFitCache;
@@ -1001,7 +1002,7 @@ namespace WeltaRia.Data
         {
             switch (m_ProviderType)
             {
-                case DataProviderType.OleDb:
+                case DataProviderType.MDB:
                     return "<DB_PASSWORD>";
                 case DataProviderType.SQLite:
                     return GetLocalDBPasswordForSQLLite(dbPath);
