@@ -109,7 +109,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			// is set; otherwise the literal "None" is stored, so clearing a vendor shows as a
 			// change to "None".
 			hg.HistoryEntries.AddEntry("Vendor",
-                (lim.DealerVendor != null && lim.DealerVendor.VendorID > 0) ? m_oRDASQL.GetDealerVendorName(lim.DealerVendor.VendorID) : "None"
+                (lim.DealerVendor != null && lim.DealerVendor.VendorID > 0) ? m_oRDASQL.GetDealerVendorName(lim.DealerVendor.VendorID, conn, trans) : "None"
                 );
 		}
 
@@ -266,7 +266,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			// lookup.
 			if (li.ShippingMethodID != Guid.Empty)
 			{
-				hg.HistoryEntries.AddEntry("Shipping Method", m_oRDASQL.GetShippingMethodName(li.ShippingMethodID));
+				hg.HistoryEntries.AddEntry("Shipping Method", m_oRDASQL.GetShippingMethodName(li.ShippingMethodID, conn, trans));
 			}
 			else
 			{
@@ -520,7 +520,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			// quote ID, so such a line is still reported as copied.
 			if (originalLineItemID != Guid.Empty)
 			{
-				originalQuoteID = m_oRDASQL.GetQuoteID(originalLineItemID);
+				originalQuoteID = m_oRDASQL.GetQuoteID(originalLineItemID, conn, trans);
 			}
 			else
 			{
@@ -530,7 +530,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			if (originalQuoteID != quoteID)
 			{
 				historyItem.HistoryAction = HistoryAction.Copied;
-				string sQuoteNumber = m_oRDASQL.GetQuoteNumber(originalQuoteID);
+				string sQuoteNumber = m_oRDASQL.GetQuoteNumber(originalQuoteID, conn, trans);
                 // The source quote number may be empty, for example when the source quote was
                 // never saved; a different resource text is then used that names the quote type
                 // from configuration.
@@ -590,10 +590,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
             hg.HistoryEntries.AddEntry("Notes", quote.SpecialOrderApprovalNotes.ToString(m_ipFormat));
 			// User IDs are turned into names here, so the history shows a change of owner or
 			// assignee by name.
-			hg.HistoryEntries.AddEntry("Assigned To User", m_oRDASQL.GetUserName(quote.SpecialOrderAssignedToUserID));
+			hg.HistoryEntries.AddEntry("Assigned To User", m_oRDASQL.GetUserName(quote.SpecialOrderAssignedToUserID, conn, trans));
 			hg.HistoryEntries.AddEntry("Engineer On Order", quote.SpecialOrderEngineerOnOrder.ToString(m_ipFormat));
 			hg.HistoryEntries.AddEntry("Expire Date", quote.SpecialOrderExpireDate.ToString("yyyy-MM-dd", m_ipFormat), HistoryDetailHandling.HideDetail);
-			hg.HistoryEntries.AddEntry("Owner", m_oRDASQL.GetUserName(quote.SpecialOrderOwnerUserID));
+			hg.HistoryEntries.AddEntry("Owner", m_oRDASQL.GetUserName(quote.SpecialOrderOwnerUserID, conn, trans));
 			hg.HistoryEntries.AddEntry("Process Complete", quote.SpecialOrderProcessComplete.ToString(m_ipFormat));
 			hg.HistoryEntries.AddEntry("Quantity Reapproval", quote.SpecialOrderQuantityReapproval.ToString(m_ipFormat));
 			hg.HistoryEntries.AddEntry("Is Special Order Quote", quote.SpecialOrderQuote.ToString(m_ipFormat));
@@ -771,7 +771,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			hg.HistoryEntries.AddEntry("Quote Type", quote.QuoteType.ToString());
 			hg.HistoryEntries.AddEntry("Send Order Acknowledgement", quote.SendOrderAcknowledgement.ToString(m_ipFormat));
 			hg.HistoryEntries.AddEntry("Ship Date", quote.ShipDate.ToString("yyyy-MM-dd", m_ipFormat), HistoryDetailHandling.HideDetail);
-			hg.HistoryEntries.AddEntry("TwoStep Company", m_oRDASQL.GetTwoStepCompanyName(quote.TwoStepCompanyID));
+			hg.HistoryEntries.AddEntry("TwoStep Company", m_oRDASQL.GetTwoStepCompanyName(quote.TwoStepCompanyID, conn, trans));
 			hg.HistoryEntries.AddEntry("Book Date", quote.BookDate.ToString("yyyy-MM-dd", m_ipFormat), HistoryDetailHandling.HideDetail);
 			hg.HistoryEntries.AddEntry("Business Segment", quote.BusinessSegment.ToString(m_ipFormat));
 			hg.HistoryEntries.AddEntry("Cancled", quote.Cancled.ToString());
@@ -805,7 +805,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			// database lookup.
 			if (quote.PromotionID > 0)
 			{
-				hg.HistoryEntries.AddEntry("Promotion", m_oRDASQL.GetPromotionName(quote.PromotionID));
+				hg.HistoryEntries.AddEntry("Promotion", m_oRDASQL.GetPromotionName(quote.PromotionID, conn, trans));
 			}
 			else
 			{
@@ -846,7 +846,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		{
 			HistoryGroup hg = hgs.CreateGroup("Client Information", "ClientInformation");
 
-			hg.HistoryEntries.AddEntry("Client", m_oRDASQL.GetClientName(quote.ClientID));
+			hg.HistoryEntries.AddEntry("Client", m_oRDASQL.GetClientName(quote.ClientID, conn, trans));
 			hg.HistoryEntries.AddEntry("Dealer PO Number", quote.DealerPONumber);
 		}
 
@@ -885,8 +885,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		    hg.HistoryEntries.AddEntry("Hold", quote.Hold.ToString(m_ipFormat));
 		    hg.HistoryEntries.AddEntry("Skip Credit Hold", quote.SkipCreditHold.ToString(m_ipFormat));
 			hg.HistoryEntries.AddEntry("Sales Rep Code", quote.SalesRepCode.ToString(m_ipFormat));
-			hg.HistoryEntries.AddEntry("Shipping Method", m_oRDASQL.GetShippingMethodName(quote.ShippingMethodID));
-			hg.HistoryEntries.AddEntry("Shipping Zone", m_oRDASQL.GetShippingZoneName(quote.ShippingZoneID));
+			hg.HistoryEntries.AddEntry("Shipping Method", m_oRDASQL.GetShippingMethodName(quote.ShippingMethodID, conn, trans));
+			hg.HistoryEntries.AddEntry("Shipping Zone", m_oRDASQL.GetShippingZoneName(quote.ShippingZoneID, conn, trans));
 			hg.HistoryEntries.AddEntry("TrackingNumber", quote.TrackingNumber);
 			// An unset effective date is stored as an empty string rather than a formatted date.
 			hg.HistoryEntries.AddEntry("Quote Effective Date", !quote.EffectiveDate.HasValue ? "" : quote.EffectiveDate.Value.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture));
@@ -1137,7 +1137,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 					// we cannot compare the two to determine whether or not header has been modified.
 					
 					// new quote so keep history as it was copied best not to clear
-					string sNumber = m_oRDASQL.GetQuoteNumber(newQuote.SourceQuoteID);
+					string sNumber = m_oRDASQL.GetQuoteNumber(newQuote.SourceQuoteID, conn, trans);
 					hei.HistoryAction = HistoryAction.Copied;
                     if (!string.IsNullOrEmpty(sNumber))
                     { hei.Note = string.Format(ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQLResources.Strings.QuoteCopiedFrom, sNumber); }
@@ -1442,7 +1442,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         // is looked up.
                         if (lim.OriginalLineItemMasterID != Guid.Empty)
                         {
-                            List<Guid> ids = m_oRDASQL.GetLineItemIDsFromLineItemMasterID(lim.OriginalLineItemMasterID);
+                            List<Guid> ids = m_oRDASQL.GetLineItemIDsFromLineItemMasterID(lim.OriginalLineItemMasterID, conn, trans);
                             Guid originalLineItemID = ids != null && ids.Count > 0 ? ids[0] : Guid.Empty;
                             CreateLineItemHistoryNote(originalLineItemID, quoteID, ref hi, conn, trans);
                         }

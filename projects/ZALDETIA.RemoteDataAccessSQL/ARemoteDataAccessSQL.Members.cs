@@ -3030,3 +3030,26 @@ namespace ZALDETIA.IDataAccess
         public abstract void SaveClient(ClientData updateClients);
     }
 }
+
+// 276_ZALDETIARemoteDataAccessSQL HistoryXMLCreation.cs: the history reads its names on the
+// save's connection and transaction; the lookups built here open their own connection.
+namespace ZALDETIA.IDataAccess
+{
+    using System;
+    using System.Collections.Generic;
+    using System.Data.SqlClient;
+
+    public abstract partial class ARemoteDataAccessSQL
+    {
+        public string GetDealerVendorName(int VendorID, SqlConnection conn, SqlTransaction trans) { return GetDealerVendorName(VendorID); }
+        public String GetShippingMethodName(Guid shippingMethodID, SqlConnection conn, SqlTransaction trans) { return GetShippingMethodName(shippingMethodID); }
+        public Guid GetQuoteID(Guid LineItemID, SqlConnection conn, SqlTransaction trans) { return GetQuoteID(LineItemID); }
+        public string GetQuoteNumber(Guid QuoteID, SqlConnection conn, SqlTransaction trans) { return GetQuoteNumber(QuoteID); }
+        public string GetUserName(Guid UserID, SqlConnection conn, SqlTransaction trans) { return GetUserName(UserID); }
+        public string GetTwoStepCompanyName(Guid companyID, SqlConnection conn, SqlTransaction trans) { return GetTwoStepCompanyName(companyID); }
+        public string GetPromotionName(int PromotionID, SqlConnection conn, SqlTransaction trans) { return GetPromotionName(PromotionID); }
+        public string GetClientName(Guid ClientID, SqlConnection conn, SqlTransaction trans) { return GetClientName(ClientID); }
+        public string GetShippingZoneName(Guid shippingZoneID, SqlConnection conn, SqlTransaction trans) { return GetShippingZoneName(shippingZoneID); }
+        public List<Guid> GetLineItemIDsFromLineItemMasterID(Guid LineItemMasterID, SqlConnection conn, SqlTransaction trans) { return GetLineItemIDsFromLineItemMasterID(LineItemMasterID); }
+    }
+}
