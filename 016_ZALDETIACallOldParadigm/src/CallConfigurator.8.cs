@@ -522,7 +522,7 @@ namespace ZALDETIA.CallOldParadigm
 			{
 			if (cfgWithoutDomain != null)
 			{
-				SetupConfigurator(cfgWithoutDomain, ConfigStruct, gClientID, false, false, false, true, oIM.UnitConfigLastModified, oIM.BrandID, oIM.IsDealerQuoteLine, CurrentAppDomain != null, lineItemMaster: oIM);
+				SetupConfigurator(cfgWithoutDomain, ConfigStruct, gClientID, false, false, false, true, oIM.UnitConfigLastModified, oIM.BrandID, oIM.IsDealerQuoteLine, CurrentAppDomain != null, oIM:oIM);
 				var sLIM = oIM.GetSerialization();
 				Return = cfgWithoutDomain.LoadNewLineItemMasterFromUnitConfig(ref sLIM);
 				oIM = new clsLineItemMaster();
@@ -531,7 +531,7 @@ namespace ZALDETIA.CallOldParadigm
 			}
 			else
 			{
-				SetupConfigurator(cfg, ConfigStruct, gClientID, false, false, false, true, oIM.UnitConfigLastModified, oIM.BrandID, oIM.IsDealerQuoteLine, false, lineItemMaster: oIM);
+				SetupConfigurator(cfg, ConfigStruct, gClientID, false, false, false, true, oIM.UnitConfigLastModified, oIM.BrandID, oIM.IsDealerQuoteLine, false, oIM:oIM);
 				Return = cfg.LoadNewLineItemMasterFromUnitConfig(ref oIM);
 			}
 			UpdateStateAfterConfigurator(cfg, cfgWithoutDomain, false);

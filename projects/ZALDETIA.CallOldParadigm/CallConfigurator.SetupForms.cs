@@ -49,5 +49,20 @@ namespace ZALDETIA.CallOldParadigm
             SetupConfigurator(IConfig, versioninfo, gClientID, SpecialOrder, KeepPrices, KeepCustomerPrices, PassPreferences, LastModified, iBrandID,
                 IsDealerQuoteLine, forCaching, PKVendorID, lineItemMaster, runNomenclaturePKTest, loadImageOverlayRepository);
         }
+
+        /// <summary>The setups of CallConfigurator.8.cs's line from unit configuration, which name the line oIM.</summary>
+        private void SetupConfigurator(IConfigurator IConfig, ConfiguratorStruct versioninfo, Guid gClientID, bool SpecialOrder, bool KeepPrices, bool KeepCustomerPrices,
+            bool PassPreferences, DateTime LastModified, int iBrandID, bool IsDealerQuoteLine, bool InAppDomain, clsLineItemMaster oIM)
+        {
+            SetupConfigurator(IConfig, versioninfo, gClientID, SpecialOrder, KeepPrices, KeepCustomerPrices, PassPreferences, LastModified, iBrandID,
+                IsDealerQuoteLine, InAppDomain, null, oIM, false);
+        }
+
+        private void SetupConfigurator(IConfiguratorNoDomain IConfig, ConfiguratorStruct versioninfo, Guid gClientID, bool SpecialOrder, bool KeepPrices, bool KeepCustomerPrices,
+            bool PassPreferences, DateTime LastModified, int iBrandID, bool IsDealerQuoteLine, bool forCaching, clsLineItemMaster oIM)
+        {
+            SetupConfigurator(IConfig, versioninfo, gClientID, SpecialOrder, KeepPrices, KeepCustomerPrices, PassPreferences, LastModified, iBrandID,
+                IsDealerQuoteLine, forCaching, null, oIM, false);
+        }
     }
 }
