@@ -642,12 +642,12 @@ namespace WeltaRia
             {
                 AssessmentWindowGroup = (AWindowGroup)selectedDataAccess.GetWindowGroupStandardObject();
                 AssessmentWindowSet = null;
-                AddFormBusinessLogic oBusinessLogic = new AddFormBusinessLogic(m_dctDataAccess, m_ConfigAppObject, false);
+                AddFormBusinessLogic oBusinessLogic = new AddFormBusinessLogic(m_dctDataAccess, m_ConfigAppObject);
                 AssessmentWindowSet =
-                    oBusinessLogic.RetrieveChosenWindowsetObject(assessmentProduct.WSID, selectedDataAccess.CurrentBrandID, AssessmentWindowGroup, false, false);
+                    oBusinessLogic.RetrieveChosenWindowsetObject(assessmentProduct.WSID, selectedDataAccess.CurrentBrandID, AssessmentWindowGroup, false);
 
-                oBusinessLogic.RunLogicForWindowSetAdd(out _, ref AssessmentWindowGroup, AssessmentWindowSet,
-                    EUnitType.WindowSet, null, Guid.Empty, null);
+                oBusinessLogic.RunLogicForWindowSetAdd(ref errorOccured, ref AssessmentWindowGroup, AssessmentWindowSet,
+                    EUnitType.WindowSet, null, Guid.Empty);
                 oBusinessLogic.PerformMullValidation(AssessmentWindowGroup, AssessmentWindowSet);
             }
             else if (assessmentProduct != null)

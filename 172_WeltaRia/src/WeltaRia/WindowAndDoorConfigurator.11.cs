@@ -310,7 +310,7 @@ namespace WeltaRia
                     }
 
 				//MWDEV-137526 - populate sizing prefs for new line
-				BusinessLogicDEC.BetweenInitialProductSelectionAndDEC( wg,null, out tempLimitationList, bSpecialOrderUnit,ref iTotalWindowPreferencesUsed, ref iTotalGrillePreferencesUsed, NomenclatureRoles.Parent, null, null, false);
+				BusinessLogicDEC.BetweenInitialProductSelectionAndDEC( wg,null, ref tempLimitationList, bSpecialOrderUnit,ref iTotalWindowPreferencesUsed, ref iTotalGrillePreferencesUsed);
 				
 				//MWDEV-151250 - Checking if dialog was closed before any model was placed. Logic depended on ProductSelectionDialog being in "Model Select" mode.
 				//Using IsWindowGroupEmpty instead.

@@ -758,7 +758,7 @@ namespace WeltaRia
                 WindowSetID = WSID
             };
 
-            var oWindowsetObject = businessLogic.RetrieveChosenWindowsetObject(retrieveOptions.WindowSetID, retrieveOptions.BrandID, wg, false, false);
+            var oWindowsetObject = businessLogic.RetrieveChosenWindowsetObject(retrieveOptions, wg, false, false);
 
             // Windowgroup is replaced only once the windowset is found. On false, the previous
             // group stays.

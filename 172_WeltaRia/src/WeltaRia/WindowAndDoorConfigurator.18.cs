@@ -131,7 +131,7 @@ namespace WeltaRia
             // Text and numeric answers must arrive as strings. Dropdown and checkbox answers must
             // be an Answer, and only its ID is passed on. Any other question type is ignored
             // without error.
-            BusinessLogicWrapping oBizLogic = new BusinessLogicWrapping(m_ConfigAppObject, false);
+            BusinessLogicWrapping oBizLogic = new BusinessLogicWrapping(m_ConfigAppObject);
 
             switch (wrapQuestion.QuestionType)
             {
@@ -175,7 +175,7 @@ namespace WeltaRia
             // data access.
             NumDisplayParams = new NumericDisplayParameters(DisplayMeasurementType, oDA.BackendMeasurementType, NumericDisplayParameters.FractionTolerance);
             BusinessLogicWrapping = new BusinessLogicWrapping(m_ConfigAppObject, true);
-            ItemBusinessLogic = new ItemBusinessLogic(DataAccessDictionary, oDA.ParadigmPlusAppConfig, ApplicationObject);
+            ItemBusinessLogic = new ItemBusinessLogic(DataAccessDictionary, oDA.ParadigmPlusAppConfig);
         }
 
         /// <summary>

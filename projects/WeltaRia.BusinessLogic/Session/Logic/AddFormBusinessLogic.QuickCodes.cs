@@ -9,7 +9,7 @@ namespace WeltaRia.BusinessLogic
         /// A window set of that ID from the brand's data access, or null when the brand or the
         /// window set is not there. The two flags are not read (nothing in the tree tells what they change).
         /// </summary>
-        public AWindowset RetrieveChosenWindowsetObject(int WSID, int BrandID, AWindowGroup windowGroup, bool GatherWSIDOnly, bool AddingStackable)
+        public AWindowset RetrieveChosenWindowsetObject(int WSID, int BrandID, AWindowGroup windowGroup, bool GatherWSIDOnly, bool AddingStackable = false)
         {
             IAppDataAccess dataAccess;
             if (AllDataAccess == null || !AllDataAccess.All.TryGetValue(BrandID, out dataAccess))
@@ -18,6 +18,12 @@ namespace WeltaRia.BusinessLogic
             }
 
             return dataAccess.GetWindowSet(WSID, false) as AWindowset;
+        }
+
+        /// <summary>The window set a product tree image names, by its ID and brand.</summary>
+        public AWindowset RetrieveChosenWindowsetObject(WindowSetImages windowSetImage, AWindowGroup windowGroup, bool GatherWSIDOnly, bool AddingStackable)
+        {
+            return RetrieveChosenWindowsetObject(windowSetImage.WindowSetID, windowSetImage.BrandID, windowGroup, GatherWSIDOnly, AddingStackable);
         }
 
         /// <summary>

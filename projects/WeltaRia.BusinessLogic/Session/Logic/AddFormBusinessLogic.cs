@@ -7,7 +7,7 @@ namespace WeltaRia.BusinessLogic
     /// <summary>The business logic of adding a product to a window group: product selection, quick codes, stacking and mulling.</summary>
     public partial class AddFormBusinessLogic
     {
-        public AddFormBusinessLogic(MultiBrandDataAccess allDataAccess, ConfiguratorAppObject appObject, bool skipDBFieldUpdateCheck)
+        public AddFormBusinessLogic(MultiBrandDataAccess allDataAccess, ConfiguratorAppObject appObject, bool skipDBFieldUpdateCheck = false)
         {
             AllDataAccess = allDataAccess;
             AppObject = appObject;
@@ -35,6 +35,13 @@ namespace WeltaRia.BusinessLogic
 
             windowset.ParentWindowGroup = windowGroup;
             windowGroup.WindowSets.Add(windowset);
+        }
+
+        /// <summary>The add without the group being edited, whose flag (a new group) the caller does not take.</summary>
+        public void RunLogicForWindowSetAdd(ref bool errorOccured, ref AWindowGroup windowGroup, AWindowset windowset, EUnitType unitType,
+            Standard standard, Guid standardID)
+        {
+            RunLogicForWindowSetAdd(out _, ref windowGroup, windowset, unitType, standard, standardID, null);
         }
 
         /// <summary>An empty group of the same kind on another brand's data access, for the same line of the same quote.</summary>

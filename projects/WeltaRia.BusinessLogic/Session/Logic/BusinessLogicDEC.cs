@@ -165,6 +165,14 @@ namespace WeltaRia.BusinessLogic
             return assemblies.Cast<TormeVex.MultilevelBom>().Select(b => new XElement("BOM", XElement.Parse(b.GetSerialization())));
         }
 
+        /// <summary>The configurator's own new line (a parent line, with no more defaults, preferences or favorite).</summary>
+        public static void BetweenInitialProductSelectionAndDEC(AWindowGroup windowGroup, AWindowGroup assessment, ref LimitationList limitations,
+            bool specialOrderUnitByDefault, ref int windowPreferencesUsed, ref int grillePreferencesUsed)
+        {
+            BetweenInitialProductSelectionAndDEC(windowGroup, assessment, out limitations, specialOrderUnitByDefault, ref windowPreferencesUsed,
+                ref grillePreferencesUsed, NomenclatureRoles.Parent, null, null, false);
+        }
+
         /// <summary>
         /// Between product selection and the DEC a new line's group takes what it starts with: the
         /// assessment's answers (building from an assessment), the brand's active preferences (not

@@ -6,7 +6,7 @@ namespace WeltaRia.BusinessLogic
     /// </summary>
     public partial class BusinessLogicWrapping
     {
-        public BusinessLogicWrapping(ConfiguratorAppObject appObject, bool skipDBFieldUpdateCheck)
+        public BusinessLogicWrapping(ConfiguratorAppObject appObject, bool skipDBFieldUpdateCheck = false)
         {
             AppObject = appObject;
             SkipDBFieldUpdateCheck = skipDBFieldUpdateCheck;

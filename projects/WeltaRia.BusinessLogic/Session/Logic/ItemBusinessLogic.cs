@@ -10,7 +10,7 @@ namespace WeltaRia.BusinessLogic
     /// <summary>The business logic of a configuration's product tree and product selection questions.</summary>
     public partial class ItemBusinessLogic
     {
-        public ItemBusinessLogic(MultiBrandDataAccess allDataAccess, ParadigmPlusAppConfig appConfig, clsApplicationObject applicationObject)
+        public ItemBusinessLogic(MultiBrandDataAccess allDataAccess, ParadigmPlusAppConfig appConfig, clsApplicationObject applicationObject = null)
         {
             AllDataAccess = allDataAccess;
             AppConfig = appConfig;
