@@ -80,7 +80,7 @@ namespace WeltaRia
             lConfigurator = new WindowAndDoorConfigurator();
          }
 
-         ((WindowAndDoorConfigurator)lConfigurator).UseRaptorDBForTestPK = UseRaptorDBForTestPK;
+         lConfigurator.UseRaptorDBForTestPK = UseRaptorDBForTestPK;
          lConfigurator.DebugMode = true;
          lConfigurator.DataAccessMode = dataAccessMode;
          if (parentForm != null)
@@ -92,13 +92,13 @@ namespace WeltaRia
                parentForm.Invoke(new MethodInvoker(delegate 
                {
                   lConfigurator.ParentWindowHandle = parentForm.Handle;
-                  ((IConfiguratorNoDomain)lConfigurator).AppIcon = parentForm.Icon;
+                  lConfigurator.AppIcon = parentForm.Icon;
                }));
             }
             else
             {
                lConfigurator.ParentWindowHandle = parentForm.Handle;
-               ((IConfiguratorNoDomain)lConfigurator).AppIcon = parentForm.Icon;
+               lConfigurator.AppIcon = parentForm.Icon;
             }
          }
          lConfigurator.CurrentVersion = CS.Version;

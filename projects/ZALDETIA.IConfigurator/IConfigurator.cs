@@ -30,6 +30,7 @@ namespace WeltaRia
         bool AllowAddPartsInXml { set; }
         bool AllowPerformanceDataToBeWritten { get; set; }
         String AppConfig { set; }
+        Icon AppIcon { set; }
         string AppIconImage { set; }
         string ApplicationObjectSerialized { set; }
         bool ApplyGlobalChanges(ref String Params);
@@ -137,6 +138,7 @@ namespace WeltaRia
         bool UpdateLineItemMasterForCopy(ref string paramsSerialization);
         bool UpdateProductKnowledge( ref string sUpdatePKParams);
         bool UpdateStockUnitProductKnowledge(ref string lom, ref string Changes, bool IgnoreChangedPKData,out string HashCodes, out string[] OverridePriceModsPerLine);
+        bool UseRaptorDBForTestPK { set; }
         string UserConfigurationChangesSerialized { get; set; }
         int UserMeasurementType { set; }
         String UserObj { get; set; }
