@@ -741,7 +741,7 @@ namespace WeltaRia
                 if (this.UseUXConfigurator() || this.UseStepConfigurator())
                 {
                     clsLineItemMaster limNew;
-                    RunCombinedProductSelectionAndDECForSingleNewLine(lom, out limNew, oParams.QuoteOpenProgressDialog, oParams.TouchQuoteParametersSerialized, null); //all logic for New Line Entry here			
+                    RunCombinedProductSelectionAndDECForSingleNewLine(lom, out limNew, oParams.QuoteOpenProgressDialog, oParams.TouchQuoteParametersSerialized); //all logic for New Line Entry here			
                     // Test results are only copied out when nomenclature PK testing is running.
                     if (m_bRunNomenclaturePKTesting)
                     {
@@ -755,7 +755,7 @@ namespace WeltaRia
                 }
                 else
                 {
-                    CreateNewLIM(ref lom, AllowMultiSelect); //pure AC      
+                    CreateNewLIM(ref lom); //pure AC      
                 }
             }
 

@@ -619,7 +619,7 @@ namespace WeltaRia
 				}
 
 				wg_local.DrawMe();
-				lom = this.ConvertWGToLIMForExistingLine(lom, wg_local, false, true, false, true, false, false, true, InitialConfigurationMethods.Direct, false, null, false);
+				lom = this.ConvertWGToLIMForExistingLine(lom, wg_local);
 				bRetVal = true;
 
 			} catch {

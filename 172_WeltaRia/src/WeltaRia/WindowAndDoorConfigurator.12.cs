@@ -749,7 +749,7 @@ namespace WeltaRia
         public bool NewWindowGroupFromWSIDAndLayout(int WSID)
         {
             var businessLogic = new AddFormBusinessLogic(m_dctDataAccess, m_ConfigAppObject, false);
-            var wg = GetNewWindowGroup(null);
+            var wg = GetNewWindowGroup();
 
             var retrieveOptions = new WindowSetImages()
             {

@@ -340,7 +340,7 @@ namespace WeltaRia
                             SwitchCurrentBrand(changedWindowGroup.DataAccess);
                             newLIM = ConvertWGToLIMForExistingLine(LIM, changedWindowGroup, false, true, false,
                                 true, parameters.DoUpdateLinesLogic, parameters.DoUpdateLinesLogic, true,
-                                TormeVex.InitialConfigurationMethods.ChangedProduct, false, null, false);
+                                TormeVex.InitialConfigurationMethods.ChangedProduct, false);
                             // A special order approval requirement on the changed group is carried
                             // up to the configurator. An approval value of None leaves the
                             // existing setting alone.

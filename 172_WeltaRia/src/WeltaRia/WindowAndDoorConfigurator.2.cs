@@ -613,7 +613,7 @@ namespace WeltaRia
             if (success)
             {
                 
-                success &= GenerateLineItemMaster(Windowgroup, out var clm, null);
+                success &= GenerateLineItemMaster(Windowgroup, out var clm);
                 parameters.LineItemMaster = clm;
             }
             return success;

@@ -488,7 +488,7 @@ namespace WeltaRia
 			}
 		}
 
-		private DEC.DecDialogResults RunCombinedProductSelectionAndDECForEdit(AWindowGroup wg, clsLineItemMaster originalLIM, bool allowMultiSelectParam, clsLineItemMaster baseLIMObjectForNewLines, out LineItemMasterList outputLineItemMasters, TouchQuoteParameters touchQuoteParameters = null)
+		private DEC.DecDialogResults RunCombinedProductSelectionAndDECForEdit(AWindowGroup wg, clsLineItemMaster originalLIM, bool allowMultiSelectParam, clsLineItemMaster baseLIMObjectForNewLines, out LineItemMasterList outputLineItemMasters, TouchQuoteParameters touchQuoteParameters)
 		{
 			m_ConfigAppObject.ConfiguratorSessionID = Guid.NewGuid();
 			this.ConfigurationSessionPerformanceData.ConfigurationSessionID = m_ConfigAppObject.ConfiguratorSessionID;

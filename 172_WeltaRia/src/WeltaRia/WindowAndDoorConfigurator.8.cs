@@ -96,7 +96,7 @@ namespace WeltaRia
                 }
                 else
                 {
-                    OutputLine = ConvertWGToLIMForExistingLine(oOriginalLine, oWG, false, true, false, true, false, false, true, InitialConfigurationMethods.Direct, false, null, false);
+                    OutputLine = ConvertWGToLIMForExistingLine(oOriginalLine, oWG);
                 }
 
                 bRet = true;

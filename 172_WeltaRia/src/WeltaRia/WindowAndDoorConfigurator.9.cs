@@ -1031,9 +1031,9 @@ namespace WeltaRia
         /// </remarks>
         private clsLineItemMaster ConvertWGToLIMForNewLine(clsLineItemMaster shellLIM,
             AWindowGroup wg,
-            TormeVex.ConfigurationStatus StainedGlassStatus = TormeVex.ConfigurationStatus.NotSet,
-            bool allowSpecialOrderPopup = false,
-            bool generateGroupings = true)
+            TormeVex.ConfigurationStatus StainedGlassStatus,
+            bool allowSpecialOrderPopup,
+            bool generateGroupings)
         {
             Action<clsLineItemMaster> showSpecialOrderForm;
             // Passing a null callback means the convertor never shows the special-order form for
@@ -1141,7 +1141,7 @@ namespace WeltaRia
         /// <param name="LoadAssessmentConfiguration">Telling the Convertor what kind of load of the line item master we are doing</param>
         /// <param name="updateTheWorld">True if this is an existing line being ugpdated</param>
         /// <returns></returns>
-        private AWindowGroup ConvertExistingLIMToWG(clsLineItemMaster lom, bool newLineFromCopy = false, TQWinAssessmentTypes LoadAssessmentConfiguration = TQWinAssessmentTypes.None, bool updateTheWorld = true)
+        private AWindowGroup ConvertExistingLIMToWG(clsLineItemMaster lom, bool newLineFromCopy, TQWinAssessmentTypes LoadAssessmentConfiguration, bool updateTheWorld)
         {
 
             // Assessment configurations and updates of a Paradigm brand load the assessment

@@ -464,7 +464,7 @@ namespace WeltaRia
                         var productSelectionForm = new WeltaRia.UI.ProductSelectionForm();
                         var _windowgroup = (AWindowGroup)this.GetWindowGroup();
 
-                        IDecInterface oDECTemp = CreateDec(null, _windowgroup, false, false, SpecialOrderStatus.None, false, false, true, iconAppIcon);
+                        IDecInterface oDECTemp = CreateDec(null, _windowgroup, false, false, SpecialOrderStatus.None, false, false, true);
 
                         if (oDECTemp != null)
                         {
