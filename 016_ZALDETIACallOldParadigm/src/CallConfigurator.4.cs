@@ -503,7 +503,7 @@ namespace ZALDETIA.CallOldParadigm
         /// <param name="ErrorMessage">IF the result fails, this indicates a failure message</param>
         /// <param name="forCopy">Indicates that the update is being done for a copy operation</param>
         /// <returns>True of update completed</returns>
-        public bool UpdatePrice(ref clsLineItemMaster oIM, bool KeepPrices, bool KeepCustomerPrices, bool UseLastestPK, ref string ErrorMessage, bool forCopy = false)
+        public bool UpdatePrice(ref clsLineItemMaster oIM, bool KeepPrices, bool KeepCustomerPrices, bool UseLastestPK, ref string ErrorMessage, bool forCopy)
         {
 
             bool retval = false;

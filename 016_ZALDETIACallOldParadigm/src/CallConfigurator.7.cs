@@ -948,7 +948,7 @@ namespace ZALDETIA.CallOldParadigm
             return paths;
         }
 
-        private void UpdateLIs(clsLineItemMaster oIM, Guid gClientID, bool KeepPrices = false, bool KeepCustomerPrices = false)
+        private void UpdateLIs(clsLineItemMaster oIM, Guid gClientID, bool KeepPrices, bool KeepCustomerPrices)
         {
             if (oIM == null)
                 return;
@@ -1034,7 +1034,7 @@ namespace ZALDETIA.CallOldParadigm
         /// overload.
         /// </summary>
         private void UpdateStateAfterConfigurator(IConfiguratorNoDomain configuratorNoDomain, IConfigurator configurator,
-            bool checkForceQuoteSpecialOrderApproval = false)
+            bool checkForceQuoteSpecialOrderApproval)
         {
             if (configurator is not null)
             {

@@ -760,12 +760,12 @@ namespace ZALDETIA.CallOldParadigm
 			}
 		}
 
-		private void SetLineItemMasterParams(ConfiguratorLineItemMasterParams Params, clsLineItemMaster LineItemMaster, bool UpdatePreferences, PreferenceGroupList Preferences = null)
+		private void SetLineItemMasterParams(ConfiguratorLineItemMasterParams Params, clsLineItemMaster LineItemMaster, bool UpdatePreferences, PreferenceGroupList Preferences)
 		{
 			SetLineItemMasterParams(Params, null, LineItemMaster, UpdatePreferences, Preferences);
 		}
 
-		private void SetLineItemMasterParams(ConfiguratorLineItemMasterParams Params, LineItemMasterList LineItemMasterList, clsLineItemMaster LineItemMaster, bool UpdatePreferences, PreferenceGroupList Preferences = null)
+		private void SetLineItemMasterParams(ConfiguratorLineItemMasterParams Params, LineItemMasterList LineItemMasterList, clsLineItemMaster LineItemMaster, bool UpdatePreferences, PreferenceGroupList Preferences)
 		{
 			SetLineItemMasterParams(Params, LineItemMasterList, LineItemMaster, string.Empty, string.Empty, UpdatePreferences, Preferences);
 		}
@@ -774,7 +774,7 @@ namespace ZALDETIA.CallOldParadigm
 		/// Reset clears any earlier values from a reused params object before the new ones are
 		/// assigned.
 		/// </summary>
-		private void SetLineItemMasterParams(ConfiguratorLineItemMasterParams Params, LineItemMasterList LineItemMasterList, clsLineItemMaster LineItemMaster, string QuickCode, string ErrorMessage, bool UpdatePreferences, PreferenceGroupList Preferences = null)
+		private void SetLineItemMasterParams(ConfiguratorLineItemMasterParams Params, LineItemMasterList LineItemMasterList, clsLineItemMaster LineItemMaster, string QuickCode, string ErrorMessage, bool UpdatePreferences, PreferenceGroupList Preferences)
 		{
 			if (Params == null)
 			{
