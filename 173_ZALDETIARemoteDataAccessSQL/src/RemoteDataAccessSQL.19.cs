@@ -548,7 +548,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             UpdateUsersLastServerUpdate(pplusConn, false, null);
         }
 
-        private void UpdateUsersLastServerUpdate(SqlConnection conn, bool externalOnly, SqlTransaction trans = null)
+        private void UpdateUsersLastServerUpdate(SqlConnection conn, bool externalOnly, SqlTransaction trans)
         {
             DiscountCodeDataAccess.UpdateUsersLastServerUpdate(conn, externalOnly, trans);
         }

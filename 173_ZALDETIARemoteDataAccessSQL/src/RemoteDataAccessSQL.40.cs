@@ -279,7 +279,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <summary>
         /// load project data or refresh project data based on opportunity
         /// </summary>
-        private void LoadProjectData(clsQuotation oQD, SqlConnection oPPlusConn, bool alwaysLoadProject = false)
+        private void LoadProjectData(clsQuotation oQD, SqlConnection oPPlusConn, bool alwaysLoadProject)
         {
             // A negative ProjectID means no project is resolved yet. The non-short-circuit | is
             // harmless here because both operands are plain values.
