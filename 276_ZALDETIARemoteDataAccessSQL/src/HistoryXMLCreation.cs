@@ -13,7 +13,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 	/// <summary>
 	///  Creates XML for quote history.
 	/// </summary>
-	public class HistoryXMLCreation
+	public partial class HistoryXMLCreation
 	{
 		private ZALDETIA.IDataAccess.ARemoteDataAccessSQL		m_oRDASQL;
 		private clsApplicationConfiguration					m_oAppConfig;
@@ -35,7 +35,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		/// <param name="conn"></param>
 		/// <param name="trans"></param>
 		/// <returns></returns>
-		public LineItemMasterHistory CreateLineItemMasterHistoryXML(clsLineItemMaster lineItemMaster, System.Data.SqlClient.SqlConnection conn = null, System.Data.SqlClient.SqlTransaction trans = null)
+		public LineItemMasterHistory CreateLineItemMasterHistoryXML(clsLineItemMaster lineItemMaster, System.Data.SqlClient.SqlConnection conn, System.Data.SqlClient.SqlTransaction trans)
 		{
 			// Builds a snapshot of the line item master and every line item it holds, so a later
 			// save can be compared with it field by field.
@@ -553,7 +553,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		/// Creates quote XML for history.
 		/// </summary>
 		/// <param name="quote">Quote</param>
-		public QuoteHistory CreateQuoteHistoryXML(clsQuotation quote, System.Data.SqlClient.SqlConnection conn = null, System.Data.SqlClient.SqlTransaction trans = null)
+		public QuoteHistory CreateQuoteHistoryXML(clsQuotation quote, System.Data.SqlClient.SqlConnection conn, System.Data.SqlClient.SqlTransaction trans)
 		{
 			QuoteHistory qHist = new QuoteHistory();
 
@@ -1035,7 +1035,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		#endregion
 
 		#region HistoryItem Methods
-		public HistoryEntryList GenerateDeletedLineItemMasterHistory(clsQuotation newQuote, Guid quoteHistoryID, System.Data.SqlClient.SqlConnection conn = null, System.Data.SqlClient.SqlTransaction trans = null)
+		public HistoryEntryList GenerateDeletedLineItemMasterHistory(clsQuotation newQuote, Guid quoteHistoryID, System.Data.SqlClient.SqlConnection conn, System.Data.SqlClient.SqlTransaction trans)
 		{
 			HistoryEntryList limHistoryItems = new HistoryEntryList();
 			// For each master marked for deletion, records one Deleted entry for the master and
@@ -1054,7 +1054,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <summary>
 		/// Generate deleted line item history for the top most line item.
         /// </summary>
-		public HistoryEntryList GenerateDeletedLineItemMasterHistory(clsLineItemMaster lim, Guid quoteHistoryID, Guid quoteID, System.Data.SqlClient.SqlConnection conn = null, System.Data.SqlClient.SqlTransaction trans = null)
+		public HistoryEntryList GenerateDeletedLineItemMasterHistory(clsLineItemMaster lim, Guid quoteHistoryID, Guid quoteID, System.Data.SqlClient.SqlConnection conn, System.Data.SqlClient.SqlTransaction trans)
 		{
 			HistoryEntryList limHistoryItems = new HistoryEntryList();
 			limHistoryItems.AddRange(GenerateLineItemMasterHistory(HistoryAction.Deleted, quoteHistoryID, quoteID, lim, null, null, true, null, null, conn, trans));
@@ -1064,7 +1064,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		/// <summary>
 		/// Generate deleted line item history for the top most line item.
 		/// </summary>
-		public HistoryEntryList GenerateDeletedLineItemHistory(clsLineItemMaster lim, clsLineItem oLI, Guid quoteHistoryID, Guid quoteID, System.Data.SqlClient.SqlConnection conn = null, System.Data.SqlClient.SqlTransaction trans = null)
+		public HistoryEntryList GenerateDeletedLineItemHistory(clsLineItemMaster lim, clsLineItem oLI, Guid quoteHistoryID, Guid quoteID, System.Data.SqlClient.SqlConnection conn, System.Data.SqlClient.SqlTransaction trans)
 		{
 			HistoryEntryList limHistoryItems = new HistoryEntryList();
 
@@ -1085,7 +1085,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		/// <param name="newQuote"></param>
 		/// <param name="oldQuoteHistoryXML"></param>
 		/// <returns></returns>
-		public HistoryEntry GenerateQuoteHistory(clsQuotation newQuote, QuoteHistory newQuoteHistory, string oldQuoteHistoryXML, HistoryAction? overrideHistoryAction, System.Data.SqlClient.SqlConnection conn = null, System.Data.SqlClient.SqlTransaction trans = null)
+		public HistoryEntry GenerateQuoteHistory(clsQuotation newQuote, QuoteHistory newQuoteHistory, string oldQuoteHistoryXML, HistoryAction? overrideHistoryAction, System.Data.SqlClient.SqlConnection conn, System.Data.SqlClient.SqlTransaction trans)
 		{
 			// A null or empty old snapshot means there is nothing to compare, which the overload
 			// below treats as a new or copied quote.
@@ -1106,7 +1106,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		/// <param name="newQuoteHistory"></param>
 		/// <param name="oldQuoteHistory"></param>
 		/// <returns></returns>
-		public HistoryEntry GenerateQuoteHistory(clsQuotation newQuote, QuoteHistory newQuoteHistory, QuoteHistory oldQuoteHistory,  HistoryAction? overrideHistoryAction, System.Data.SqlClient.SqlConnection conn = null, System.Data.SqlClient.SqlTransaction trans = null)
+		public HistoryEntry GenerateQuoteHistory(clsQuotation newQuote, QuoteHistory newQuoteHistory, QuoteHistory oldQuoteHistory,  HistoryAction? overrideHistoryAction, System.Data.SqlClient.SqlConnection conn, System.Data.SqlClient.SqlTransaction trans)
 		{
 			HistoryEntry hei = new HistoryEntry(newQuote.QuotationID);
 
@@ -1336,7 +1336,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		/// <param name="newLIMHistory"></param>
 		/// <param name="oldLIMHistory"></param>
 		/// <returns></returns>
-		public HistoryEntryList GenerateLineItemMasterHistory(Guid quoteID, Guid parentID, clsLineItemMaster lim, LineItemMasterHistory newLIMHistory, string oldLIMHistory, LineItemMasterHashCode hc, string oldAttributeXML, string newAttributeXML, HistoryAction? overrideHistoryAction, System.Data.SqlClient.SqlConnection conn = null, System.Data.SqlClient.SqlTransaction trans = null)
+		public HistoryEntryList GenerateLineItemMasterHistory(Guid quoteID, Guid parentID, clsLineItemMaster lim, LineItemMasterHistory newLIMHistory, string oldLIMHistory, LineItemMasterHashCode hc, string oldAttributeXML, string newAttributeXML, HistoryAction? overrideHistoryAction, System.Data.SqlClient.SqlConnection conn, System.Data.SqlClient.SqlTransaction trans)
 		{
 			LineItemMasterHistory oldLIMHistoryObject = null;
 			if (oldLIMHistory != null && oldLIMHistory.Length > 0)
@@ -1348,7 +1348,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			return GenerateLineItemMasterHistory(quoteID, parentID, lim, newLIMHistory, oldLIMHistoryObject, hc, oldAttributeXML, newAttributeXML, overrideHistoryAction, conn, trans);
 		}
 
-		public HistoryEntryList GenerateLineItemMasterHistory(Guid quoteID, Guid parentID, clsLineItemMaster lim, LineItemMasterHistory newLIMHistory, LineItemMasterHistory oldLIMHistory, LineItemMasterHashCode hc, string oldAttributeXML, string newAttributeXML, HistoryAction? overrideHistoryAction, System.Data.SqlClient.SqlConnection conn = null, System.Data.SqlClient.SqlTransaction trans = null)
+		public HistoryEntryList GenerateLineItemMasterHistory(Guid quoteID, Guid parentID, clsLineItemMaster lim, LineItemMasterHistory newLIMHistory, LineItemMasterHistory oldLIMHistory, LineItemMasterHashCode hc, string oldAttributeXML, string newAttributeXML, HistoryAction? overrideHistoryAction, System.Data.SqlClient.SqlConnection conn, System.Data.SqlClient.SqlTransaction trans)
 		{
 			HistoryEntryList hils = new HistoryEntryList();
 			HistoryAction action;
