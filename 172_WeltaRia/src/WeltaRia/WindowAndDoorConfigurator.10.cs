@@ -642,12 +642,12 @@ namespace WeltaRia
             {
                 AssessmentWindowGroup = (AWindowGroup)selectedDataAccess.GetWindowGroupStandardObject();
                 AssessmentWindowSet = null;
-                AddFormBusinessLogic oBusinessLogic = new AddFormBusinessLogic(m_dctDataAccess, m_ConfigAppObject, false);
+                AddFormBusinessLogic oBusinessLogic = new AddFormBusinessLogic(m_dctDataAccess, m_ConfigAppObject);
                 AssessmentWindowSet =
-                    oBusinessLogic.RetrieveChosenWindowsetObject(assessmentProduct.WSID, selectedDataAccess.CurrentBrandID, AssessmentWindowGroup, false, false);
+                    oBusinessLogic.RetrieveChosenWindowsetObject(assessmentProduct.WSID, selectedDataAccess.CurrentBrandID, AssessmentWindowGroup, false);
 
-                oBusinessLogic.RunLogicForWindowSetAdd(out _, ref AssessmentWindowGroup, AssessmentWindowSet,
-                    EUnitType.WindowSet, null, Guid.Empty, null);
+                oBusinessLogic.RunLogicForWindowSetAdd(ref errorOccured, ref AssessmentWindowGroup, AssessmentWindowSet,
+                    EUnitType.WindowSet, null, Guid.Empty);
                 oBusinessLogic.PerformMullValidation(AssessmentWindowGroup, AssessmentWindowSet);
             }
             else if (assessmentProduct != null)
@@ -741,7 +741,7 @@ namespace WeltaRia
                 if (this.UseUXConfigurator() || this.UseStepConfigurator())
                 {
                     clsLineItemMaster limNew;
-                    RunCombinedProductSelectionAndDECForSingleNewLine(lom, out limNew, oParams.QuoteOpenProgressDialog, oParams.TouchQuoteParametersSerialized, null); //all logic for New Line Entry here			
+                    RunCombinedProductSelectionAndDECForSingleNewLine(lom, out limNew, oParams.QuoteOpenProgressDialog, oParams.TouchQuoteParametersSerialized); //all logic for New Line Entry here			
                     // Test results are only copied out when nomenclature PK testing is running.
                     if (m_bRunNomenclaturePKTesting)
                     {
@@ -755,7 +755,7 @@ namespace WeltaRia
                 }
                 else
                 {
-                    CreateNewLIM(ref lom, AllowMultiSelect); //pure AC      
+                    CreateNewLIM(ref lom); //pure AC      
                 }
             }
 
