@@ -508,8 +508,7 @@ namespace WeltaRiaEditor
             // With no current cell, row 0 is assumed. When the insert reports the same row or a
             // negative index, the current cell is left where it is.
             int oldRow = this.dataGridAttributeRecords.CurrentCell == null ? 0 : this.dataGridAttributeRecords.CurrentCell.RowIndex;
-            DataGridViewHelper.InsertRow(this.dataGridAttributeRecords);
-            int rIndex = this.dataGridAttributeRecords.CurrentCell.RowIndex;
+            int rIndex = DataGridViewHelper.InsertRow(this.dataGridAttributeRecords);
             if (oldRow != rIndex && rIndex >= 0)
             {
                 DataGridViewColumn firstVisibleColumn = this.dataGridAttributeRecords.Columns.GetFirstColumn(DataGridViewElementStates.Visible);

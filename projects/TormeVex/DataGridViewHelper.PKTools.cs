@@ -36,15 +36,16 @@ namespace TormeVex
 
         /// <summary>
         /// Inserts an empty row before the current row, or adds one at the end when there is
-        /// none, and makes it current.
+        /// none, and makes it current; returns the inserted row's index.
         /// </summary>
-        public static void InsertRow(DataGridView grid)
+        public static int InsertRow(DataGridView grid)
         {
             int index = grid.CurrentCell != null ? grid.CurrentCell.RowIndex
                 : (grid.NewRowIndex >= 0 ? grid.NewRowIndex : grid.Rows.Count);
             grid.Rows.Insert(index, 1);
             if (grid.Columns.Count > 0)
                 grid.CurrentCell = grid[grid.CurrentCell != null ? grid.CurrentCell.ColumnIndex : 0, index];
+            return index;
         }
 
         /// <summary>
