@@ -737,7 +737,7 @@ namespace WeltaRiaEditor {
 					}
 					// Cleared first so links from the previously shown answer do not carry over.
 					ctlLinkedProductGroups.Clear();
-					ctlLinkedProductGroups.Initialize(m_AO, TormeVex.ProductGroups.LinkedObjectsForProductGroups.MullAnswer, answer.AnswerID, TormeVex.ProductGroups.ProductGroupTypes.All);
+					ctlLinkedProductGroups.Initialize(m_AO, TormeVex.ProductGroups.LinkedObjectsForProductGroups.MullAnswers, answer.AnswerID, TormeVex.ProductGroups.ProductGroupTypes.All);
 				}
 				else {
 					butSave.Enabled = false;
@@ -771,7 +771,7 @@ namespace WeltaRiaEditor {
 				// Placeholder ID until SaveAnswer receives the real one from the database.
 				currentAnswer.AnswerID = -1;
 				ctlLinkedProductGroups.Clear();
-				ctlLinkedProductGroups.Initialize(m_AO, TormeVex.ProductGroups.LinkedObjectsForProductGroups.MullAnswer, currentAnswer.AnswerID, TormeVex.ProductGroups.ProductGroupTypes.All);
+				ctlLinkedProductGroups.Initialize(m_AO, TormeVex.ProductGroups.LinkedObjectsForProductGroups.MullAnswers, currentAnswer.AnswerID, TormeVex.ProductGroups.ProductGroupTypes.All);
 			}
 		}
 

@@ -215,7 +215,7 @@ namespace WeltaRiaEditor
                 // A new node has an empty ID box, so Parse throws and the catch leaves the product
                 // group control uninitialized.
                 int recID = int.Parse(this.txtID.Text);
-                this.ctlLinkedProductGroups.Initialize(m_AO, LinkedObjectsForProductGroups.TreeNode, recID, ProductGroupTypes.AllProducts);
+                this.ctlLinkedProductGroups.Initialize(m_AO, LinkedObjectsForProductGroups.TreeNodes, recID, ProductGroupTypes.AllProducts);
             }
             catch
             {

@@ -860,7 +860,7 @@ namespace WeltaRiaEditor
                     }
 
                     ctlLinkedProductGroups.Clear();
-                    ctlLinkedProductGroups.Initialize(_appObject, TormeVex.ProductGroups.LinkedObjectsForProductGroups.WindowDimensionAnswer, da.AnswerID, TormeVex.ProductGroups.ProductGroupTypes.ProductGroupTypeBuildCodesOnly);
+                    ctlLinkedProductGroups.Initialize(_appObject, TormeVex.ProductGroups.LinkedObjectsForProductGroups.WindowDimensionAnswers, da.AnswerID, TormeVex.ProductGroups.ProductGroupTypes.ProductGroupTypeBuildCodesOnly);
                 }
                 else
                 {
@@ -911,7 +911,7 @@ namespace WeltaRiaEditor
 				currentAnswer = new DimensionAnswer();
                 currentAnswer.AnswerID = Guid.NewGuid();
                 ctlLinkedProductGroups.Clear();
-                ctlLinkedProductGroups.Initialize(_appObject, TormeVex.ProductGroups.LinkedObjectsForProductGroups.WindowDimensionAnswer, currentAnswer.AnswerID, TormeVex.ProductGroups.ProductGroupTypes.ProductGroupTypeBuildCodesOnly);
+                ctlLinkedProductGroups.Initialize(_appObject, TormeVex.ProductGroups.LinkedObjectsForProductGroups.WindowDimensionAnswers, currentAnswer.AnswerID, TormeVex.ProductGroups.ProductGroupTypes.ProductGroupTypeBuildCodesOnly);
             }
         }
         #endregion

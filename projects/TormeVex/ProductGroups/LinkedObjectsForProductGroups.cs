@@ -162,5 +162,9 @@ namespace TormeVex.ProductGroups
         PatternAnswer = GrillePatternAnswer,
         TypeApplication = GrilleApp,
         PatternApplication = GrillePattern,
+        // The editor's (239) mull answer, tree node and window dimension answer screens link under these names.
+        MullAnswers = MullAnswer,
+        TreeNodes = TreeNode,
+        WindowDimensionAnswers = WindowDimensionAnswer,
     }
 }
