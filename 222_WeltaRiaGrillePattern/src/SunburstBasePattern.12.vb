@@ -317,7 +317,7 @@ Partial Public MustInherit Class SunburstBasePattern
 
                 ' Last index of the left half of the bars. For 6 bars this is 3 - 0 - 1 = 2,
                 ' so indices 0 to 2 sit on one side of the vertical.
-                BarsOnOneSideOfVert = CInt(GeneralMath.Round(BarXCoords.Length / 2, 0, GeneralMath.RoundDirection.Up)) - BarXCoords.Length Mod 2 - 1
+                BarsOnOneSideOfVert = CInt(GeneralMath.Round(BarXCoords.Length / 2, 0, 2)) - BarXCoords.Length Mod 2 - 1
 
                 Dim Start, Stop1, Offset1 As Integer
                 Select Case JoineryType.RadiusBarAlignmentPriority
@@ -334,7 +334,7 @@ Partial Public MustInherit Class SunburstBasePattern
                                 Offset1 = 1
                             Case Else
                                 Start = LBound(BarXCoords)
-                                Stop1 = CInt(GeneralMath.Round(BarXCoords.Length / 2, 0, GeneralMath.RoundDirection.Up)) - BarXCoords.Length Mod 2 - 1
+                                Stop1 = CInt(GeneralMath.Round(BarXCoords.Length / 2, 0, 2)) - BarXCoords.Length Mod 2 - 1
                                 Offset1 = 1
                         End Select
                     Case RadiusBarAlignments.InsideToOutside
@@ -349,7 +349,7 @@ Partial Public MustInherit Class SunburstBasePattern
                                 Stop1 = LBound(BarXCoords)
                                 Offset1 = -1
                             Case Else
-                                Start = CInt(GeneralMath.Round(BarXCoords.Length / 2, 0, GeneralMath.RoundDirection.Up)) - BarXCoords.Length Mod 2 - 1
+                                Start = CInt(GeneralMath.Round(BarXCoords.Length / 2, 0, 2)) - BarXCoords.Length Mod 2 - 1
                                 Stop1 = LBound(BarXCoords)
                                 Offset1 = -1
                         End Select

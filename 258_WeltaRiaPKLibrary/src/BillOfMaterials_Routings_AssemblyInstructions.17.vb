@@ -39,7 +39,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         ' window's step carries its own sequence.
         oInstruction = _
             New MultilevelBomInstruction( _
-                AppendInstructionSequence("1043M - Casement Frame Hardware Schedule", strSequenceToUse), "")
+                AppendInstructionSequence("1043M - Casement Frame Hardware Schedule", strSequenceToUse))
 
         'Add the instruction to the assembly
         oAssembly.Instructions.Add(oInstruction)
@@ -99,7 +99,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         ' Built the same way as the frame step: schedule title combined with the product sequence.
         oInstruction = _
             New MultilevelBomInstruction( _
-                AppendInstructionSequence("1126M - Teutonic Sash Hardware Schedule", strSequenceToUse), "")
+                AppendInstructionSequence("1126M - Teutonic Sash Hardware Schedule", strSequenceToUse))
 
         'Add the instruction to the assembly
         oAssembly.Instructions.Add(oInstruction)

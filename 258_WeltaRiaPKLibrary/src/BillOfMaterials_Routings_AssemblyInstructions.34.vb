@@ -65,7 +65,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 
     Dim sMullType = GetInstructionValueFromAssemblyInstruction("Mull Type", oWrappingAssembly)
     Dim sMullConnectionType = GetInstructionValueFromAssemblyInstruction("Mull Connection Type", oWrappingAssembly)
-    Dim oCutAccessoriesPartsListInstruction As New MultilevelBomInstruction("1281M - Cut Accessories Parts List", "")
+    Dim oCutAccessoriesPartsListInstruction As New MultilevelBomInstruction("1281M - Cut Accessories Parts List")
     Dim oCutAccessoriesPartsLabelInstruction As New MultilevelBomInstruction("1258M - Cut Accessories Parts Label", "Manawa Final Assembly")
     Dim bCreate1074Instruction As Boolean = False
     ' The 1074M instruction is added only for field mulls with a Flush Mull, Impact or V707

@@ -167,7 +167,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         Dim strUnitType As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Unit Type")
         Dim strScreenColor As String = GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Screen Color", True)
 
-        Dim oPartsScanList As New MultilevelBomInstruction("1005M - Screen Parts List", "")
+        Dim oPartsScanList As New MultilevelBomInstruction("1005M - Screen Parts List")
 
         For Each oPart As MultilevelBomPart In oAssembly.Parts
             If strAccessoriesScreens.Contains("No") Or strAccessoriesScreens = "Component Back-Order" Or strUnitType = "Screen Only" Then

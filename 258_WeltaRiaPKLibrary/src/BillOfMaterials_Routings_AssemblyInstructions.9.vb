@@ -539,7 +539,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                                     ' A single handle is centered on the top rail and
                                                     ' rounded to 1/64 inch. For example, a rail length
                                                     ' of 30.5 gives 15.25, shown as 15 1/4".
-                                                    fHandleLocation = TormeVex.GeneralMath.Round(fRailLength / 2, 0.015625, CType(1, TormeVex.GeneralMath.RoundDirection))
+                                                    fHandleLocation = TormeVex.GeneralMath.Round(fRailLength / 2, 0.015625, 1)
                                                     sHandleLocation = TormeVex.GeneralMath.ConvertDecimalToFraction(fHandleLocation, 0.015625) & """"
                                                     ' Exit For leaves only this inner rail search. The
                                                     ' outer loop keeps scanning parts, so if several
@@ -572,7 +572,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                         If Not oSubPart.Instructions("Cut Length") Is Nothing Then
                                             If IsNumeric(oSubPart.Instructions("Cut Length").Value) Then
                                                 Dim fRailLength As Single = oSubPart.Instructions("Cut Length").Value
-                                                fHandleLocation = TormeVex.GeneralMath.Round(fRailLength / 2, 0.015625, CType(1, TormeVex.GeneralMath.RoundDirection))
+                                                fHandleLocation = TormeVex.GeneralMath.Round(fRailLength / 2, 0.015625, 1)
                                                 sHandleLocation = TormeVex.GeneralMath.ConvertDecimalToFraction(fHandleLocation, 0.015625) & """"
                                                 Exit For
                                             End If
@@ -599,7 +599,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                         If Not oPart.Instructions("Cut Length") Is Nothing Then
                             If IsNumeric(oPart.Instructions("Cut Length").Value) Then
                                 Dim fRailLength As Single = oPart.Instructions("Cut Length").Value
-                                fHandleLocation = TormeVex.GeneralMath.Round(fRailLength / 2, 0.015625, CType(1, TormeVex.GeneralMath.RoundDirection))
+                                fHandleLocation = TormeVex.GeneralMath.Round(fRailLength / 2, 0.015625, 1)
                                 sHandleLocation = TormeVex.GeneralMath.ConvertDecimalToFraction(fHandleLocation, 0.015625) & """"
                                 Exit For
                             End If

@@ -194,7 +194,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions : Inherits We
                 Dim InstnVal As String
                 ' A new work center instruction is made for each top-level node. It is attached
                 ' only if one of the branches below gives it a value.
-                Dim WorkCtrInstruction As New MultilevelBomInstruction("Work Center", "")
+                Dim WorkCtrInstruction As New MultilevelBomInstruction("Work Center")
 
                 If Common.Windows(Index).MultiLevelBOM(i).Name = "Unit" Then
 
@@ -350,7 +350,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions : Inherits We
                 For Each SubAssy As MultilevelBom In Common.Windows(Index).MultiLevelBOM(i)
 
                     ' Of the subassembly kinds below, only grille bars set this value.
-                    Dim SubAssyInstruction As New MultilevelBomInstruction("Work Center", "")
+                    Dim SubAssyInstruction As New MultilevelBomInstruction("Work Center")
 
                     'CR27512 - Modular Transom Series windows do not run on Fentech.  So why does Fentech Glazing Beads appear on the Glazing Bead report?
 

@@ -80,6 +80,12 @@ namespace TormeVex
             return rounded * tolerance;
         }
 
+        /// <summary>Round with the direction as the PK libraries number it: 0 nearest, 1 down, 2 up.</summary>
+        public static double Round(double value, double tolerance, int direction)
+        {
+            return Round(value, tolerance, direction == 1 ? RoundDirection.Down : direction == 2 ? RoundDirection.Up : RoundDirection.Nearest);
+        }
+
         /// <summary>Round for single values, as the libraries that hold sizes in singles call it.</summary>
         public static float Round(float value, float tolerance, RoundDirection direction)
         {

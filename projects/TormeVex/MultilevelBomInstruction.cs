@@ -12,6 +12,11 @@ namespace TormeVex
             this.Value = Value;
         }
 
+        /// <summary>An instruction known by its name alone (258's work centers and parts lists); its value is empty.</summary>
+        public MultilevelBomInstruction(string Name) : this(Name, "")
+        {
+        }
+
         /// <summary>An instruction whose value is read as that kind (a cut length, a radius...).</summary>
         public MultilevelBomInstruction(string Name, object Value, InstructionTypes InstructionType) : this(Name, Value)
         {
