@@ -1020,7 +1020,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
         private bool PrintReport(WorkOrderInfoList workOrderList, bool print, AssemblySequenceList oAssmList, string ScanValue)
         {
             bool bPrinted = true;
-            string sDefaultPrinter = TormeVex.MyUtilities.GetDefaultPrinter();
+            string sDefaultPrinter = MyUtilities.GetDefaultPrinter();
 
             if (this.cbxReport.SelectedValue != null)
             {
