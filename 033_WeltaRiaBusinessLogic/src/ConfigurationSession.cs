@@ -4584,7 +4584,7 @@ namespace WeltaRia.BusinessLogic
                     return InitiateSessionFromWindowSetIDResult.InvalidWindowSet;
                 }
 
-                if (newWindowSet.ObjectType != WindowObjectTypes.Windowset)
+                if (newWindowSet.ObjectType != WindowObjectTypes.WindowSet)
                 {
                     return InitiateSessionFromWindowSetIDResult.InvalidWindowSet;
                 }

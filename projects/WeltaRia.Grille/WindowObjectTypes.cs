@@ -8,6 +8,8 @@ namespace WeltaRia
         ParadigmWindow,
         ParadigmDefaults,
         Catalog,
-        Wrap
+        Wrap,
+        // 033's session start names a window set so; the value is never shown or stored by name.
+        WindowSet = Windowset
     }
 }
