@@ -46,6 +46,12 @@ namespace WeltaRia
         /// the columns, its height less its horizontal mulls by the rows; between the brand's
         /// dimension logic's (PK 215) hooks, as its pieces log them ("BeforeWindowSetFillWindows -> ...").
         /// </summary>
+        /// <summary>172's form of FillWindowsWrap.</summary>
+        public void FillWindows()
+        {
+            FillWindowsWrap();
+        }
+
         public virtual void FillWindowsWrap()
         {
             if (Windows.Count == 0)

@@ -490,7 +490,7 @@ namespace WeltaRia
             // Windows[0] is read below. The standard lookup depends on those windows existing.
             windowGroupfinal.WindowSets.Add(oAWS);
             oAWS.ApplyLayoutChangesWrap();
-            oAWS.FillWindowsWrap();
+            oAWS.FillWindows();
 
             Standard standardclass = null;
 
