@@ -12,6 +12,8 @@ namespace WeltaRia.Data
     public partial interface IAppDataAccess : IDisposable, IWindowDataAccess
     {
         DBSchemaVersions CurrentSchemaVersion { get; }
+        /// <summary>ParadigmPlusAppConfig under 172's name for it.</summary>
+        ParadigmPlusAppConfig SeldaVexAppConfig { get; }
         bool IsNomenclatureBrand { get; }
         IDictionary<string, clsProductGroup> ProductGroupsByName { get; }
         Hashtable ProductGroups { get; }

@@ -4,6 +4,11 @@ namespace WeltaRia.Data
 {
     public partial class LocalDataAccess
     {
+        public ParadigmPlusAppConfig SeldaVexAppConfig
+        {
+            get { return ParadigmPlusAppConfig; }
+        }
+
         /// <summary>An EDI window set kept for an integration database: the local store keeps none (as part 021's local data access has it).</summary>
         public Guid AddEDIWindowset(Guid ID, string Desc, string Serialization, int WSID, string EDICode, string IntegrationDBConnectionString, string CustomerItemNumber, Guid ConfiguratorVersion)
         {

@@ -29,6 +29,12 @@ namespace WeltaRia
             get { return ParadigmPlusAppConfig; }
         }
 
+        /// <summary>The settings under 172's name for them.</summary>
+        public ParadigmPlusAppConfig SeldaVexAppConfig
+        {
+            get { return ParadigmPlusAppConfig; }
+        }
+
         /// <summary>Answers a dimension of the window set and records who answered it.</summary>
         public virtual void TrackDimensionChange(Dimension dimension, Answer answer, AnsweredBy answeredBy = AnsweredBy.Code)
         {

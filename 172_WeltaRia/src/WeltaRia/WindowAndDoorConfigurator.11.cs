@@ -86,7 +86,7 @@ namespace WeltaRia
                 oAppDAForAssessmentBrand = this.m_dctDataAccess.All[0];
             }
 
-			CombinedProductSelectionAndDECConfiguration oProductConfiguratorConfiguration = new CombinedProductSelectionAndDECConfiguration(limStatic, limActive, this.m_ConfigAppObject, m_oQuote, AllowMultiSelect, bScreensRequired, oAppDAForAssessmentBrand, this.m_dctDataAccess, this.m_sToken, this.iconAppIcon, BusinessLogicDEC.GetDECFormTitle(oAppDAForAssessmentBrand.ParadigmPlusAppConfig, oClientInfo), NumericDisplayParameters.DisplayMeasurementType, NumericDisplayParameters.FractionTolerance, KeepOverRidePricing, KeepOverriddenCustomerPricing, this.GetConfiguratorVersion(), m_bIsDealerQuoteLine,this.m_iNextMinorLineNumber, this.m_NoClientStockUnits,false , false, this.bReadOnly,this.ApplicationObject,this.ProgrammingPoints,PreferenceGroupsConfiguration,PreferenceGroupsConfigurationXML,m_oAppConfigCP,null, this.ConfigurationSessionPerformanceData,bRemote, ParentWindowHandle, this.oClientInfo, bSpecialOrderUnit,null,m_oUserConfigurationChanges,ProdNodeImageOverlayRepository);
+			CombinedProductSelectionAndDECConfiguration oProductConfiguratorConfiguration = new CombinedProductSelectionAndDECConfiguration(limStatic, limActive, this.m_ConfigAppObject, m_oQuote, AllowMultiSelect, bScreensRequired, oAppDAForAssessmentBrand, this.m_dctDataAccess, this.m_sToken, this.iconAppIcon, BusinessLogicDEC.GetDECFormTitle(oAppDAForAssessmentBrand.SeldaVexAppConfig, oClientInfo), NumericDisplayParameters.DisplayMeasurementType, NumericDisplayParameters.FractionTolerance, KeepOverRidePricing, KeepOverriddenCustomerPricing, this.GetConfiguratorVersion(), m_bIsDealerQuoteLine,this.m_iNextMinorLineNumber, this.m_NoClientStockUnits,false , false, this.bReadOnly,this.ApplicationObject,this.ProgrammingPoints,PreferenceGroupsConfiguration,PreferenceGroupsConfigurationXML,m_oAppConfigCP,null, this.ConfigurationSessionPerformanceData,bRemote, ParentWindowHandle, this.oClientInfo, bSpecialOrderUnit,null,m_oUserConfigurationChanges,ProdNodeImageOverlayRepository);
 
             AssessmentConfigurator frmConfigurator = null;
             try
@@ -159,7 +159,7 @@ namespace WeltaRia
 		private void CreateNewLIMStainedGlass(AWindowGroup oWG, ref ConfigurationStatus TempStainedGlassStatus, ref DecDialogResults eResult)
 		{
 			oWG.MullingWorkflow = MullingWorkflows.StainedGlass;
-			AWindowset oWS = (AWindowset)this.oDA.GetWindowSet(oWG.ParadigmPlusAppConfig.RunStainedGlassOnlyUnit, false);
+			AWindowset oWS = (AWindowset)this.oDA.GetWindowSet(oWG.SeldaVexAppConfig.RunStainedGlassOnlyUnit, false);
 			foreach (Question q in oWS.LayoutQuestions) {
 				if (q.LayoutQuestionType == LayoutQuestionTypes.Basic) {
 					foreach (Answer a in q.Answers) {
@@ -232,7 +232,7 @@ namespace WeltaRia
             // pass windowgroup between screens
 			
             AWindowGroup wg = GetNewWindowGroup(lom);
-			if (wg.ParadigmPlusAppConfig.RunStainedGlassOnly) {
+			if (wg.SeldaVexAppConfig.RunStainedGlassOnly) {
                 StartTime = DateTime.Now;
                 CreateNewLIMStainedGlass(wg, ref TempStainedGlassStatus, ref eResult);
                 EndTime = DateTime.Now;
@@ -244,7 +244,7 @@ namespace WeltaRia
 				// CreateCustomMulledUnit right.
 				bool CustomProcess = bDebug || ValidateSecurity("CreateCustomMulledUnit");
 				pfrm = new UI.ProductSelectionForm(this.m_dctDataAccess, wg, m_sToken, false,CustomProcess,  NumericDisplayParameters,this.m_ConfigAppObject, this.iconAppIcon, this.ParentWindowHandle);
-                pfrm.PartsButtonVisible = wg.ParadigmPlusAppConfig.ShowPartsButton;
+                pfrm.PartsButtonVisible = wg.SeldaVexAppConfig.ShowPartsButton;
                 pfrm.ConfigurationSessionPerformanceInfo = ConfigurationSessionPerformanceData;
 				// Reopens the tree at the node used by the previous new line. m_iPrevTreeID is -1
 				// or 0 when there is none.
@@ -317,7 +317,7 @@ namespace WeltaRia
 				isWindowGroupEmpty = WindowGroup.IsWindowGroupEmpty(wg);
 
                 //MWDEV-151507 - force start of configuration if window group through product selection is empty and configurator has WG setting&VSAProcess
-                if (isWindowGroupEmpty && wg.ParadigmPlusAppConfig.EmptyWindowGroupsAreCustomProcess) {
+                if (isWindowGroupEmpty && wg.SeldaVexAppConfig.EmptyWindowGroupsAreCustomProcess) {
                     // With an empty group and this setting, the DEC dialog is skipped and the
                     // result is treated as Accept.
                     allowEmptyConfiguration = true;
@@ -329,7 +329,7 @@ namespace WeltaRia
                     StartTime = DateTime.Now;
                     dec = CreateDec(null, wg, false, false, SpecialOrderStatus.None, false, false, false, iconAppIcon);
                     frm = (System.Windows.Forms.Form) dec;
-                    dec.PartsButtonVisible = wg.ParadigmPlusAppConfig.ShowPartsButton;
+                    dec.PartsButtonVisible = wg.SeldaVexAppConfig.ShowPartsButton;
                     dec.AcceptNewVisible = AllowAcceptNew;
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;
 
@@ -369,7 +369,7 @@ namespace WeltaRia
 
                 if (eResult != DecDialogResults.Calcel) {
 
-	                if (isWindowGroupEmpty && wg.ParadigmPlusAppConfig.EmptyWindowGroupsAreCustomProcess) {
+	                if (isWindowGroupEmpty && wg.SeldaVexAppConfig.EmptyWindowGroupsAreCustomProcess) {
 	                    // If there are no mullWindowGroups within WindowGroup, WG is empty, and we have a setting to
 	                    // enable this functionality, add a MullWindowGroup with all required parts that will
 	                    // guarantee the configuration will be put into Process mode (and flags set correctly).
@@ -669,7 +669,7 @@ namespace WeltaRia
                 AWindowGroup wg = convertor.ConvertLIMToWG(tempLIM, wgParams);
 
                 ////MWDEV-150736 Partially created MWG leads to abort of empty configuration
-                if (WindowGroup.IsWindowGroupEmpty(wg) && wg.ParadigmPlusAppConfig.EmptyWindowGroupsAreCustomProcess) {
+                if (WindowGroup.IsWindowGroupEmpty(wg) && wg.SeldaVexAppConfig.EmptyWindowGroupsAreCustomProcess) {
                     // Returns true without writing copyParams.LineItemMaster, so the copied line
                     // stays as given.
                     return true;

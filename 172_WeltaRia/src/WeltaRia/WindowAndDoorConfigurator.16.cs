@@ -88,7 +88,7 @@ namespace WeltaRia
                         ScreensRequired = bScreensRequired,
                         ParentConfiguratorType = ParentConfiguratorType,
                         CheckPKUpdate = false,
-                        Preferences = oDA.ParadigmPlusAppConfig.ApplyPrefsToLostAnswersOnUpdate
+                        Preferences = oDA.SeldaVexAppConfig.ApplyPrefsToLostAnswersOnUpdate
                             ? m_lPreferences
                             : null,
                         ForCopy = false,
@@ -515,7 +515,7 @@ namespace WeltaRia
                 new WeltaRia.DECGraphic.CombinedProductSelectionAndDECConfiguration(
                     null, originalLIM, m_ConfigAppObject, m_oQuote, false, bScreensRequired, oDA,
                     m_dctDataAccess, m_sToken, iconAppIcon,
-                    WeltaRia.BusinessLogic.BusinessLogicDEC.GetDECFormTitle(oDA.ParadigmPlusAppConfig,
+                    WeltaRia.BusinessLogic.BusinessLogicDEC.GetDECFormTitle(oDA.SeldaVexAppConfig,
                         oClientInfo),
                     NumericDisplayParameters.DisplayMeasurementType, NumericDisplayParameters.FractionTolerance,
                     KeepOverRidePricing, KeepOverriddenCustomerPricing, GetConfiguratorVersion(),
@@ -775,7 +775,7 @@ namespace WeltaRia
                 AWindow oWindow = oWS.Windows[0];
 
                 //get flag tthat tells us to ignore the visibility of the questions too
-                bool ignoreVisible = oWG.ParadigmPlusAppConfig.ApplyGlobalChangesToInvisibleQandA;
+                bool ignoreVisible = oWG.SeldaVexAppConfig.ApplyGlobalChangesToInvisibleQandA;
 
                 //limits in the way, cause you only either apply Q's, Grille Q's or DIM Q's, so set the min and the max
                 //then set the correct values.   We choose the smallest diff.
@@ -1050,7 +1050,7 @@ namespace WeltaRia
                 RunUpdateTheWorld(oWG, false, false, false, true);
 
                 //get flag tthat tells us to ignore the visibility of the questions too
-                bool ignoreVisible = oWG.ParadigmPlusAppConfig.ApplyGlobalChangesToInvisibleQandA;
+                bool ignoreVisible = oWG.SeldaVexAppConfig.ApplyGlobalChangesToInvisibleQandA;
 
                 //limits in the way, cause you only either apply Q's, Grille Q's or DIM Q's, so set the min and the max
                 //then set the correct values.   We choose the smallest diff.

@@ -736,7 +736,7 @@ namespace WeltaRia
             AWindowGroup oWG = GetNewWindowGroup(oLIM);
             // Preferences are applied to lost answers only when preferences are loaded and the app
             // config asks for it. Otherwise the plain load is used.
-            if (m_lPreferences != null && oWG.ParadigmPlusAppConfig.ApplyPrefsToLostAnswersOnUpdate)
+            if (m_lPreferences != null && oWG.SeldaVexAppConfig.ApplyPrefsToLostAnswersOnUpdate)
             {
                 oWG.LoadSerialization(oLIM.UnitConfiguration, false, true, m_lPreferences);
             }
@@ -807,7 +807,7 @@ namespace WeltaRia
             //Generate HashCodes after being pre-priced
             HashCodes.Add(this.windowgroup.CalculateSKUHashCode(ZensaVik.NonColorMonotonicFingerprint));
             HashCodes.Add(this.windowgroup.CalculateSKUHashCode(ZensaVik.SimpleMonotonicFingerprint));
-            if (this.windowgroup.ParadigmPlusAppConfig.PKSetsStockUnitHash)
+            if (this.windowgroup.SeldaVexAppConfig.PKSetsStockUnitHash)
                 HashCodes.Add(this.windowgroup.CalculateSKUHashCode(ZensaVik.ProductKnowledgeSets));   
 
             //Update client stock unit fields for any mulling sub lines
@@ -824,7 +824,7 @@ namespace WeltaRia
                     OverridePriceModsPerLine = new clsNameValueVisibleList[oLIM.LineItems.Count];
                     this.windowgroup.ClientStockUnitID = iSKU;
 
-                    if (!windowgroup.ParadigmPlusAppConfig.RunSecondPassForMullingGroups)
+                    if (!windowgroup.SeldaVexAppConfig.RunSecondPassForMullingGroups)
                     {
                         //The windowgroup pricing process handles mulling group stockunits
                         for (int lineIndex = 0; lineIndex < oLIM.LineItems.Count; lineIndex++)

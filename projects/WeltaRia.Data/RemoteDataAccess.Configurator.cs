@@ -1,0 +1,10 @@
+namespace WeltaRia.Data
+{
+    public partial class RemoteDataAccess
+    {
+        public ParadigmPlusAppConfig SeldaVexAppConfig
+        {
+            get { return ParadigmPlusAppConfig; }
+        }
+    }
+}
