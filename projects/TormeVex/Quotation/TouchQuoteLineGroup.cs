@@ -9,7 +9,7 @@ namespace TormeVex.Quotation
         public int Order { get; set; }
         public int ZALRINEXCategoryID { get; set; }
         public Guid SourceID { get; set; }
-        public int BrandID { get; set; }
+        public int? BrandID { get; set; }
 
 
     }
