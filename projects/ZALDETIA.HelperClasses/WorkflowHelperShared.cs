@@ -341,7 +341,6 @@ namespace ZALDETIA.HelperClasses
             switch (eStatus)
             {
                 case QuoteTaskStatuses.Active:
-                case QuoteTaskStatuses.InProgress:
                 case QuoteTaskStatuses.Overdue:
                 case QuoteTaskStatuses.ReOpened:
                     return true;
@@ -394,7 +393,6 @@ namespace ZALDETIA.HelperClasses
                             oTask.Status = fired ? QuoteTaskStatuses.Active : QuoteTaskStatuses.Skipped;
                         break;
                     case QuoteTaskStatuses.Active:
-                    case QuoteTaskStatuses.InProgress:
                         if (oTask.Status == QuoteTaskStatuses.Active && !parentsFinished)
                             oTask.Status = QuoteTaskStatuses.Inactive;
                         else if (DateTime.Today > oTask.DeadlineDate.Date)

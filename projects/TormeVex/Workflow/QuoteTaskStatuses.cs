@@ -7,8 +7,8 @@ namespace TormeVex
         Active,
         // 078's workflow tab names the state the engine sets and the task queries list as Active.
         Activated = Active,
-        InProgress = 3,
-        Completed,
+        InProgress = Active,
+        Completed = 4,
         Incomplete,
         Overdue,
         Skipped,
