@@ -2818,7 +2818,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 while (oReader.Read())
                 {
                     WorkOrder workOrder = new WorkOrder();
-                    if (oReader["WorkOrderID"] != System.DBNull.Value) workOrder.WorkOrderID = oReader["WorkOrderID"].ToString();
+                    if (oReader["WorkOrderID"] != System.DBNull.Value) workOrder.WorkOrderID = Convert.ToInt32(oReader["WorkOrderID"]);
                     if (oReader["WorkOrderNumber"] != System.DBNull.Value) workOrder.WorkOrderNumber = oReader["WorkOrderNumber"].ToString();
                     if (oReader["LineItemID"] != System.DBNull.Value) workOrder.LineItemID = new Guid(oReader["LineItemID"].ToString());
                     workOrder.SplitFlag = true; // because it's WorkOrderGroupID it's guaranteed to be split!

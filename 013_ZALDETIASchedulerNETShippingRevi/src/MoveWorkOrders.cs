@@ -484,7 +484,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     // Only rows whose Add box is checked count, and they are matched to orders by
                     // WorkOrderID. The break stops at the first match, so each order is marked at
                     // most once. Unchecked orders keep their current values.
-                    if (((bool)dgvRow.Cells[colAdd.Index].Value) && (Convert.ToInt32(dgvRow.Cells[ColumnWorkOrderID.Name].Value) == Convert.ToInt32(oWorkOrder.WorkOrderID)))
+                    if (((bool)dgvRow.Cells[colAdd.Index].Value) && (Convert.ToInt32(dgvRow.Cells[ColumnWorkOrderID.Name].Value) == oWorkOrder.WorkOrderID))
                     {
                         // In the add path these columns are hidden, so no reason or comment is
                         // copied. A reason of -1 (the blank entry) or 0 leaves the order's

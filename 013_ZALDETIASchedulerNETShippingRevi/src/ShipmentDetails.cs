@@ -515,7 +515,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             {
                 foreach (WorkOrder wo  in workOrderGroup.WorkOrders)
                 {
-                    woIDs.Add(Convert.ToInt32(wo.WorkOrderID));
+                    woIDs.Add(wo.WorkOrderID);
                 }
                 lineIDs.Add(workOrderGroup.LineItemID);
             }
@@ -535,7 +535,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 // note each wo list will be a temp list for 1 shipping groups
                 foreach (WorkOrder wo in m_alWOrkOrders)
                 {
-                    if (!woIDs.Contains(Convert.ToInt32(wo.WorkOrderID)))
+                    if (!woIDs.Contains(wo.WorkOrderID))
                         newList.Add(wo);
                 }
 

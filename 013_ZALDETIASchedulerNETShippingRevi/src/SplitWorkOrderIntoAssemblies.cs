@@ -165,7 +165,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 					WorkOrder oWO = new WorkOrder();
 					if (reader["WorkOrderID"] != DBNull.Value)
 					{
-						oWO.WorkOrderID = reader["WorkOrderID"].ToString();
+						oWO.WorkOrderID = Convert.ToInt32(reader["WorkOrderID"]);
 					}
 					if (reader["WorkOrderNumber"] != DBNull.Value)
 					{
@@ -248,7 +248,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 				// fetched again.
 				if (oWO.Assemblies == null || oWO.Assemblies.Count == 0)
 				{
-					List<AssemblySequence> ASs = GetAssemblyInformation(Convert.ToInt32(oWO.WorkOrderID));
+					List<AssemblySequence> ASs = GetAssemblyInformation(oWO.WorkOrderID);
 					oWO.Assemblies = new ArrayList(ASs);
 				}
 				PopulateAssemblies(oWO);
@@ -310,7 +310,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 					// This work order was never opened in the grid, so its sequences are loaded
 					// now. Those that are unplanned or already on the default shipment are sent to
 					// the default shipment.
-					List<AssemblySequence> ASS = GetAssemblyInformation(Convert.ToInt32(oWO.WorkOrderID));
+					List<AssemblySequence> ASS = GetAssemblyInformation(oWO.WorkOrderID);
 					oWO.Assemblies = new ArrayList(ASS);
 					if (oWO.Assemblies != null)
 					{

@@ -220,7 +220,7 @@ namespace ZALDETIA.SchedulerNET
 							WorkOrder newOrder = order.CloneMe();
 							// Zero makes AddSplitWorkOrder treat the clone as a new record rather
 							// than an update of the source order.
-							newOrder.WorkOrderID = "0";
+							newOrder.WorkOrderID = 0;
 							newOrder.WorkOrderIndex = (int)counter;
 							newOrder.WorkOrderNumber = newWoNum;
 							// Marks each clone as one unit, so a later SplitWorkOrderNonConfigured
@@ -243,7 +243,7 @@ namespace ZALDETIA.SchedulerNET
 							// The caller's order object is overwritten in turn with each split's
 							// identity. On return it holds the last split's ID and number, not the
 							// original's.
-							order.WorkOrderID = currentList.WorkOrderID.ToString();
+							order.WorkOrderID = currentList.WorkOrderID;
 							order.WorkOrderNumber = currentList.WorkOrderNumber;
 							order.WorkOrderQty = currentList.WorkOrderQty;
 							order.WorkOrderIndex = currentList.WorkOrderIndex;

@@ -39,7 +39,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         {
             foreach (WorkOrder order in DataAccess.GetWorkOrdersToShip())
             {
-                if (WorkOrderIDs.Contains(Convert.ToInt32(order.WorkOrderID)) || (!order.SplitFlag && LineItemIDs.Contains(order.LineItemID)))
+                if (WorkOrderIDs.Contains(order.WorkOrderID) || (!order.SplitFlag && LineItemIDs.Contains(order.LineItemID)))
                     continue;
                 lvWorkOrders.Items.Add(new ListViewItem(new[] { order.WorkOrderNumber, order.SalesOrderNumber, order.LineNumber, order.Quantity.ToString(),
                     order.ShippingName, order.ShipCity, order.ShippingZone2, order.ShippingMethod2 }) { Tag = order });

@@ -162,15 +162,15 @@ namespace ZALDETIA.SchedulerNET
                 ExecuteOn(Connection, "RemoveWOGroupFromShipment", "@WorkOrderGroupID", group.ID);
         }
 
-        public virtual void AddWorkOrdersHistory(string WorkOrderID, string ActivityType, string Description)
+        public virtual void AddWorkOrdersHistory(int WorkOrderID, string ActivityType, string Description)
         {
             AddWorkOrdersHistory(WorkOrderID, ActivityType, Description, null, false);
         }
 
         /// <summary>Adds an entry to the work order's history (by the signed-in user).</summary>
-        public virtual void AddWorkOrdersHistory(string WorkOrderID, string ActivityType, string Description, SqlConnection Connection, bool IsSystem)
+        public virtual void AddWorkOrdersHistory(int WorkOrderID, string ActivityType, string Description, SqlConnection Connection, bool IsSystem)
         {
-            ExecuteOn(Connection, "AddWorkOrdersHistory", "@WorkOrderID", Convert.ToInt32(WorkOrderID), "@ActivityType", ActivityType, "@Description", Description,
+            ExecuteOn(Connection, "AddWorkOrdersHistory", "@WorkOrderID", WorkOrderID, "@ActivityType", ActivityType, "@Description", Description,
                 "@UserID", User == null ? Guid.Empty : User.UserID, "@IsSystem", IsSystem);
         }
 
@@ -183,7 +183,7 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Saves the work order's manifest and packing slip printed flags.</summary>
         public virtual void UpdateManifestPackingSlipPrintedforWorkOrders(WorkOrder WorkOrder)
         {
-            Execute("UpdateManifestPackingSlipPrintedforWorkOrder", "@WorkOrderID", Convert.ToInt32(WorkOrder.WorkOrderID),
+            Execute("UpdateManifestPackingSlipPrintedforWorkOrder", "@WorkOrderID", WorkOrder.WorkOrderID,
                 "@ManifestPrinted", WorkOrder.WOManifestPrinted, "@PackingSlipPrinted", WorkOrder.WOPackingSlipPrinted);
         }
 
@@ -216,9 +216,9 @@ namespace ZALDETIA.SchedulerNET
             return Convert.ToInt32(Scalar("GetParentBranchIDByBranchName", "@BranchName", BranchName) ?? 0);
         }
 
-        public virtual WorkOrder GetWorkOrderByWorkOrderID(string WorkOrderID, SqlConnection Connection)
+        public virtual WorkOrder GetWorkOrderByWorkOrderID(int WorkOrderID, SqlConnection Connection)
         {
-            return GetWorkOrderByWorkOrderID(Convert.ToInt32(WorkOrderID));
+            return GetWorkOrderByWorkOrderID(WorkOrderID);
         }
 
         /// <summary>The group's work orders with what the shipping conformation shows of them.</summary>
@@ -236,13 +236,13 @@ namespace ZALDETIA.SchedulerNET
         public virtual void AddBackOrderReasonToWorkOrders(WorkOrder WorkOrder, int ShipmentID)
         {
             if (WorkOrder.BackOrderReasonID > 0 || !string.IsNullOrEmpty(WorkOrder.BackOrderComment))
-                AddBackOrderReasonToWorkOrders(new List<int> { Convert.ToInt32(WorkOrder.WorkOrderID) }, WorkOrder.BackOrderReasonID, WorkOrder.BackOrderComment, ShipmentID);
+                AddBackOrderReasonToWorkOrders(new List<int> { WorkOrder.WorkOrderID }, WorkOrder.BackOrderReasonID, WorkOrder.BackOrderComment, ShipmentID);
         }
 
         /// <summary>Marks the work order loaded (or not); IsLoaded takes the state stored.</summary>
         public virtual void UpdateWOLoadStatus(WorkOrder WorkOrder, ref bool IsLoaded)
         {
-            IsLoaded = Convert.ToBoolean(Scalar("UpdateWorkOrderLoadStatus", "@WorkOrderID", Convert.ToInt32(WorkOrder.WorkOrderID), "@IsLoaded", IsLoaded) ?? IsLoaded);
+            IsLoaded = Convert.ToBoolean(Scalar("UpdateWorkOrderLoadStatus", "@WorkOrderID", WorkOrder.WorkOrderID, "@IsLoaded", IsLoaded) ?? IsLoaded);
         }
 
         /// <summary>Marks the group's work orders of the line item on the shipment loaded (or not), the first Quantity of them.</summary>
@@ -259,7 +259,7 @@ namespace ZALDETIA.SchedulerNET
 
         public virtual void UpdatePackagingWorkOrders(WorkOrder WorkOrder)
         {
-            Execute("UpdatePackagingWorkOrder", "@WorkOrderID", Convert.ToInt32(WorkOrder.WorkOrderID), "@PackagingID", WorkOrder.PackagingID,
+            Execute("UpdatePackagingWorkOrder", "@WorkOrderID", WorkOrder.WorkOrderID, "@PackagingID", WorkOrder.PackagingID,
                 "@Weight", WorkOrder.Weight, "@TotalWeight", WorkOrder.TotalWeight);
         }
 

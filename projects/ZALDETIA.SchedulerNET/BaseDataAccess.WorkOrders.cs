@@ -57,7 +57,7 @@ namespace ZALDETIA.SchedulerNET
             Execute("UpdateSplitFlag", "@LineItemID", LineItemID, "@SplitFlag", SplitFlag);
         }
 
-        /// <summary>Stores a split work order: a new record when its ID is "0", else an update of the split of that ID.</summary>
+        /// <summary>Stores a split work order: a new record when its ID is 0, else an update of the split of that ID.</summary>
         public virtual void AddSplitWorkOrder(WorkOrder Order, bool Tracking)
         {
             Execute("AddSplitWorkOrder", "@WorkOrderID", Order.WorkOrderID, "@LineItemID", Order.LineItemID, "@WorkOrderNumber", Order.WorkOrderNumber,
@@ -89,7 +89,7 @@ namespace ZALDETIA.SchedulerNET
             WorkOrder newOrder = Order.CloneMe();
             Order.Quantity = Convert.ToDouble(Quantities[0]);
             newOrder.Quantity = Convert.ToDouble(Quantities[1]);
-            newOrder.WorkOrderID = Convert.ToString(id);
+            newOrder.WorkOrderID = Convert.ToInt32(id);
             return newOrder;
         }
 
@@ -136,7 +136,7 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>Whether the work order is on a closed shipment.</summary>
-        public virtual bool IsInClosedShipment(string WorkOrderID)
+        public virtual bool IsInClosedShipment(int WorkOrderID)
         {
             return Convert.ToBoolean(Scalar("IsInClosedShipment", "@WorkOrderID", WorkOrderID) ?? false);
         }
@@ -155,7 +155,7 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>Changes the status of the one split work order.</summary>
-        public virtual void UpdateScheduledStatusSplitWO(string WorkOrderID, ScheduledStatus OldStatus, ScheduledStatus NewStatus)
+        public virtual void UpdateScheduledStatusSplitWO(int WorkOrderID, ScheduledStatus OldStatus, ScheduledStatus NewStatus)
         {
             Execute("UpdateScheduledStatusSplitWO", "@WorkOrderID", WorkOrderID, "@OldStatus", (int)OldStatus, "@NewStatus", (int)NewStatus,
                 "@UserID", User == null ? Guid.Empty : User.UserID);

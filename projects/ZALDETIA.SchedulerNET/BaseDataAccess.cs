@@ -194,10 +194,7 @@ namespace ZALDETIA.SchedulerNET
             Type type = item.GetType();
             foreach (DataColumn column in row.Table.Columns)
             {
-                // The most derived property of the name (WorkOrderInfo hides the model's WorkOrderID).
-                PropertyInfo property = null;
-                for (Type declaring = type; property == null && declaring != null; declaring = declaring.BaseType)
-                    property = declaring.GetProperty(column.ColumnName, BindingFlags.Public | BindingFlags.Instance | BindingFlags.IgnoreCase | BindingFlags.DeclaredOnly);
+                PropertyInfo property = type.GetProperty(column.ColumnName, BindingFlags.Public | BindingFlags.Instance | BindingFlags.IgnoreCase);
                 if (property == null || !property.CanWrite || row.IsNull(column))
                     continue;
                 Type target = Nullable.GetUnderlyingType(property.PropertyType) ?? property.PropertyType;

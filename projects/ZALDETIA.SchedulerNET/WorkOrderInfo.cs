@@ -5,12 +5,11 @@ namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
     /// A work order as the scans and the split read it from the scheduler's rows, which no part
-    /// holds: the model's work order with its number as the rows hold it (whether it is loaded on its
+    /// holds: the model's work order (whether it is loaded on its
     /// shipment is the model's IsLoaded).
     /// </summary>
     public class WorkOrderInfo : WorkOrder
     {
-        public new int WorkOrderID { get; set; }
     }
 
     /// <summary>The work orders a scan or a split reads.</summary>

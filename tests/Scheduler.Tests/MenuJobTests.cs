@@ -123,7 +123,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         [Fact]
         public void UndoingAReceivedReturnDeletesItAndPutsTheWorkOrderBack()
         {
-            m_oData.ReturnOrders.Add(new WorkOrder { WorkOrderID = "41", WorkOrderNumber = "2001 1of1", IsReturn = true, Location = "Dock" });
+            m_oData.ReturnOrders.Add(new WorkOrder { WorkOrderID = 41, WorkOrderNumber = "2001 1of1", IsReturn = true, Location = "Dock" });
 
             using (Form returns = (Form)m_oWindow.OpenScreen("Bar Coding/Receive Returns"))
             {

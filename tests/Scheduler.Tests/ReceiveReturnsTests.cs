@@ -24,7 +24,7 @@ namespace ZALDETIA.SchedulerNET.Tests
 
         public override WorkOrder GetWorkOrderByOrderID(int WorkOrderID)
         {
-            return ReturnOrders.FirstOrDefault(o => o.WorkOrderID == WorkOrderID.ToString());
+            return ReturnOrders.FirstOrDefault(o => o.WorkOrderID == WorkOrderID);
         }
 
         public override void SaveReturnedUnitInfo(ReturnedUnit Unit, ReturnedUnitSaveAction Action)
@@ -51,8 +51,8 @@ namespace ZALDETIA.SchedulerNET.Tests
         [Fact]
         public void AScannedReturnIsReceivedToTheChosenLocationWithItsReasonAndAWorkOrderThatIsNoReturnIsRefused()
         {
-            m_oData.ReturnOrders.Add(new WorkOrder { WorkOrderID = "41", WorkOrderNumber = "2001 1of1", IsReturn = true });
-            m_oData.ReturnOrders.Add(new WorkOrder { WorkOrderID = "42", WorkOrderNumber = "2002 1of1" });
+            m_oData.ReturnOrders.Add(new WorkOrder { WorkOrderID = 41, WorkOrderNumber = "2001 1of1", IsReturn = true });
+            m_oData.ReturnOrders.Add(new WorkOrder { WorkOrderID = 42, WorkOrderNumber = "2002 1of1" });
 
             using (Form returns = (Form)m_oWindow.OpenScreen("Bar Coding/Receive Returns"))
             {

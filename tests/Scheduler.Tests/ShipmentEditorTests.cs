@@ -53,9 +53,9 @@ namespace ZALDETIA.SchedulerNET.Tests
         private Form NewShipmentWithPickedWorkOrders()
         {
             Guid acme = Guid.NewGuid(), quote = Guid.NewGuid();
-            m_oData.WorkOrdersToShip.Add(new WorkOrder { WorkOrderID = "11", WorkOrderNumber = "5001 2", LineItemID = Guid.NewGuid(), Quantity = 2, WindowCount = 3, ClientID = acme, QuoteID = quote, ShippingMethod2 = "Truck" });
-            m_oData.WorkOrdersToShip.Add(new WorkOrder { WorkOrderID = "12", WorkOrderNumber = "5002", LineItemID = Guid.NewGuid(), Quantity = 1, WindowCount = 1, ClientID = acme, QuoteID = quote, ShippingMethod2 = "Courier" });
-            m_oData.WorkOrdersToShip.Add(new WorkOrder { WorkOrderID = "13", WorkOrderNumber = "6001", LineItemID = Guid.NewGuid(), Quantity = 4, WindowCount = 2, ClientID = Guid.NewGuid(), QuoteID = Guid.NewGuid(), ShippingMethod2 = "Truck" });
+            m_oData.WorkOrdersToShip.Add(new WorkOrder { WorkOrderID = 11, WorkOrderNumber = "5001 2", LineItemID = Guid.NewGuid(), Quantity = 2, WindowCount = 3, ClientID = acme, QuoteID = quote, ShippingMethod2 = "Truck" });
+            m_oData.WorkOrdersToShip.Add(new WorkOrder { WorkOrderID = 12, WorkOrderNumber = "5002", LineItemID = Guid.NewGuid(), Quantity = 1, WindowCount = 1, ClientID = acme, QuoteID = quote, ShippingMethod2 = "Courier" });
+            m_oData.WorkOrdersToShip.Add(new WorkOrder { WorkOrderID = 13, WorkOrderNumber = "6001", LineItemID = Guid.NewGuid(), Quantity = 4, WindowCount = 2, ClientID = Guid.NewGuid(), QuoteID = Guid.NewGuid(), ShippingMethod2 = "Truck" });
             Form form = (Form)m_oWindow.OpenScreen("Shipping/New Shipment");
             TabControl tabs = Find<TabControl>(form, "tabShipment");
             tabs.SelectedTab = tabs.TabPages["tpShipment"];

@@ -92,7 +92,7 @@ namespace ZALDETIA.SchedulerNET.Tests
             Writes.Add((ActualShipDate ? "ship " : "plan ship ") + Date.ToString("MM/dd") + " " + string.Join(",", WorkOrders.ConvertAll(o => o.WorkOrderNumber)));
         }
 
-        public override bool IsInClosedShipment(string WorkOrderID) { return false; }
+        public override bool IsInClosedShipment(int WorkOrderID) { return false; }
 
         public override WorkOrderInfoList ScanWorkOrderAsComplete(Guid UserID, Guid MachineID, string WorkOrderNumber, string Location, string SubLocation,
             bool UpdateChildAssemblies, int Status, int SectionsComplete, Guid? QuoteID, int? UpdateQuantity, bool UpdateStatus, bool FromShipping,

@@ -616,7 +616,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                         UpdatePartSequenceReusePartBit(lAssemblyIDs);
                     }
 
-                    m_oDataAccess.ReworkWorkOrder(Convert.ToInt32(m_oWorkOrder.WorkOrderID),
+                    m_oDataAccess.ReworkWorkOrder(m_oWorkOrder.WorkOrderID,
                                                     nReworkCode,
                                                     strComment,
                                                     strCause,
@@ -639,7 +639,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                     }
 
                     m_oDataAccess.ReworkAssemblies(oAssemblyIdList.ToString(),
-                                                    Convert.ToInt32(m_oWorkOrder.WorkOrderID),
+                                                    m_oWorkOrder.WorkOrderID,
                                                     nReworkCode,
                                                     strComment,
                                                     strCause,
@@ -668,7 +668,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                 }
 
                 m_oDataAccess.ReworkAssemblies(oAssemblyIdList.ToString(),
-                                                Convert.ToInt32(m_oWorkOrder.WorkOrderID),
+                                                m_oWorkOrder.WorkOrderID,
                                                 nReworkCode,
                                                 strComment,
                                                 strCause,
@@ -683,7 +683,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                 {
                     int iLastAssyInstance = 0;
                     //get the max last instance for the assembly
-                    foreach (int i in m_oDataAccess.GetAssemblyInstanceNumbersForWorkOrderAndAssembly(Convert.ToInt32(m_oWorkOrder.WorkOrderID), iAssyId))
+                    foreach (int i in m_oDataAccess.GetAssemblyInstanceNumbersForWorkOrderAndAssembly(m_oWorkOrder.WorkOrderID, iAssyId))
                     {
                         if (i > iLastAssyInstance)
                             iLastAssyInstance = i;
@@ -698,7 +698,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 
             if (chkRushWorkOrder.Checked)
             {
-                m_oDataAccess.RushWorkOrder(Convert.ToInt32(m_oWorkOrder.WorkOrderID), true);
+                m_oDataAccess.RushWorkOrder(m_oWorkOrder.WorkOrderID, true);
             }
 
             // The reload happens after the rework so the control shows the new assembly sequences
@@ -717,7 +717,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                 // When no work order object is loaded, the back order reason falls back to the
                 // work order of the scanned assembly sequence.
                 if (m_oWorkOrder != null)
-                    workOrders.Add(Convert.ToInt32(m_oWorkOrder.WorkOrderID));
+                    workOrders.Add(m_oWorkOrder.WorkOrderID);
                 else
                     workOrders.Add(m_oAssemblySequence.WorkOrderID);
                 m_oDataAccess.AddBackOrderReasonToWorkOrders(workOrders, Convert.ToInt32(cboReason.SelectedValue), txtReasonComment.Text, 0);
@@ -726,7 +726,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
             // The manufacturing status is recalculated last, after the rework, rush and back order
             // changes have been written.
             if (m_oWorkOrder != null)
-                m_oDataAccess.CalculateWOManufacturingStatus(Convert.ToInt32(m_oWorkOrder.WorkOrderID));
+                m_oDataAccess.CalculateWOManufacturingStatus(m_oWorkOrder.WorkOrderID);
             else if(m_oAssemblySequence != null)
                 m_oDataAccess.CalculateWOManufacturingStatus(m_oAssemblySequence.WorkOrderID);
 
@@ -1275,7 +1275,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                 return false;
             }
 
-            if (m_oWorkOrder != null && Convert.ToInt32(m_oWorkOrder.WorkOrderID) != 0)
+            if (m_oWorkOrder != null && m_oWorkOrder.WorkOrderID != 0)
             {
                 if (!m_oConfig.EnableReworkOfInvoicedAndShippedWorkOrders)
                 {
@@ -1323,7 +1323,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
                 }
 
                 // opening the control with the source work order ID
-                ctlWOAssemblySeq.Initialize(m_oClsAppObj, m_oWorkOrder.LineItemID, m_oDataAccess, m_oConfig, Convert.ToInt32(m_oWorkOrder.WorkOrderID));
+                ctlWOAssemblySeq.Initialize(m_oClsAppObj, m_oWorkOrder.LineItemID, m_oDataAccess, m_oConfig, m_oWorkOrder.WorkOrderID);
                 m_sWorkOrderNumber = m_oWorkOrder.WorkOrderNumber;
                 if (m_oAssembly != null)
                 {
@@ -1393,7 +1393,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
         private void UpdatePartSequenceReusePartBit(List<int> oAssemblyIDsList)
         {
             // Only part sequences of non-rejected assemblies are considered.
-            List<ReworkAssemblyParts> lstReworkAssemblyParts = m_oDataAccess.GetPartSequencesForNonRejectedAssemblies(Convert.ToInt32(m_oWorkOrder.WorkOrderID), oAssemblyIDsList);
+            List<ReworkAssemblyParts> lstReworkAssemblyParts = m_oDataAccess.GetPartSequencesForNonRejectedAssemblies(m_oWorkOrder.WorkOrderID, oAssemblyIDsList);
             List<int> lstPartSequencesReuse = new List<int>();
             List<int> lstPartSequencesNoReuse = new List<int>();
             foreach (ReworkAssemblyParts reworkAssemblyPart in lstReworkAssemblyParts)

@@ -259,7 +259,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 
             // Taken before UpdateAllLocation moves the order, so undo can put it back.
             oUndoData.OriginalLocation = m_oWorkOrder.Location;
-            oUndoData.WorkOrderID = Convert.ToInt32(m_oWorkOrder.WorkOrderID);
+            oUndoData.WorkOrderID = m_oWorkOrder.WorkOrderID;
             oUndoData.WorkOrderNumber = m_oWorkOrder.WorkOrderNumber;
             
             m_oReturnData.LineItemID = m_oWorkOrder.LineItemID;
@@ -268,7 +268,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
             ctlReturnDetails.UpdateReturnUnit(m_oReturnData, out sLocationCode);
 
             m_oBDA.SaveReturnedUnitInfo(m_oReturnData, ReturnedUnitSaveAction.WorkOrder);
-            m_oBDA.UpdateWorkOrderReturnedUnit(Convert.ToInt32(m_oWorkOrder.WorkOrderID), m_oReturnData.ReturnedUnitID);
+            m_oBDA.UpdateWorkOrderReturnedUnit(m_oWorkOrder.WorkOrderID, m_oReturnData.ReturnedUnitID);
             m_oBDA.UpdateAllLocation(m_oWorkOrder.WorkOrderNumber,
                                      (byte)WODestinationsEnum.WhereIAm,
                                      sLocationCode, String.Empty);

@@ -11,7 +11,7 @@ namespace TormeVex.Scheduling
         public string AssemblyName { get; set; } = string.Empty;
         public string AssemblyDescription { get; set; } = string.Empty;
         public string ExtraData1 { get; set; } = string.Empty;
-        public string WorkOrderID { get; set; } = string.Empty;
+        public int WorkOrderID { get; set; }
         public string WorkOrderNumber { get; set; } = string.Empty;
         public string SalesOrderNumber { get; set; } = string.Empty;
         public string ClientName { get; set; } = string.Empty;

@@ -25,7 +25,7 @@ namespace TormeVex.Scheduling
         }
 
         #region Identity
-        public string WorkOrderID { get; set; } = string.Empty;
+        public int WorkOrderID { get; set; }
         public string WorkOrderNumber { get; set; } = string.Empty;
         public int WorkOrderIndex { get; set; }
         public Guid WorkOrderGroupID { get; set; }

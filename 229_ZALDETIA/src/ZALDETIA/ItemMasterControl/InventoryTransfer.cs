@@ -395,7 +395,7 @@ namespace ZALDETIA.ItemMasterControl
                         {
                             for (int u = 0; u < alworkorder.Count; u++)
                             {
-                                if (alworkorder[u].WorkOrderID == oItemTransfer.ItemMasterID.ToString())
+                                if (alworkorder[u].WorkOrderID == oItemTransfer.ItemMasterID)
                                 {
                                     oItemTransfer.ItemCode = alworkorder[u].WorkOrderNumber;
                                     oItemTransfer.ItemDescription = alworkorder[u].Description;
