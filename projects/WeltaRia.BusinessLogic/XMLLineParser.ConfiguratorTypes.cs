@@ -6,8 +6,9 @@ using System.Xml.Linq;
 namespace WeltaRia.BusinessLogic
 {
     /// <summary>
-    /// Reads a line given as XML: <c>&lt;line WindowsetID="n"&gt;&lt;attribute name="question" value="answer"/&gt;...&lt;/line&gt;</c>
-    /// (the plainest form: nothing in the tree shows the line XML).
+    /// Reads a line given as XML in the form 232's charges hand it: <c>&lt;root&gt;&lt;windowset&gt;&lt;windowsetid&gt;n&lt;/windowsetid&gt;
+    /// &lt;attribute name="question" value="answer"/&gt;...&lt;/windowset&gt;&lt;/root&gt;</c> (no part shows a line's
+    /// attributes: they are the window set's attribute elements).
     /// </summary>
     public static class XMLLineParser
     {
@@ -25,8 +26,9 @@ namespace WeltaRia.BusinessLogic
 
         public static XMLLineItem ParseXMLForLine(XElement lineElem)
         {
-            var line = new XMLLineItem { WindowsetID = (int?)lineElem.Attribute("WindowsetID") ?? 0 };
-            foreach (XElement attribute in lineElem.Elements("attribute"))
+            XElement windowset = lineElem.Element("windowset") ?? new XElement("windowset");
+            var line = new XMLLineItem { WindowsetID = (int?)windowset.Element("windowsetid") ?? 0 };
+            foreach (XElement attribute in windowset.Elements("attribute"))
             {
                 line.Attributes.Add(new XMLLineAttribute { Name = (string)attribute.Attribute("name"), Value = (string)attribute.Attribute("value") });
             }

@@ -279,7 +279,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 CallConfigurator callConfigurator = ConfiguratorOverABrand(folder, pkRoot);
                 System.Collections.Generic.Dictionary<string, PKConversionErrorLevels> errors;
                 TormeVex.Quotation.clsLineItemMaster line = callConfigurator.GetLineItemMasterFromXML(
-                    System.Xml.Linq.XElement.Parse("<line WindowsetID=\"7\"><attribute name=\"COLOR\" value=\"PURPLE\" /></line>"), out errors, Guid.Empty);
+                    System.Xml.Linq.XElement.Parse("<root><windowset><windowsetid>7</windowsetid><attribute name=\"COLOR\" value=\"PURPLE\" /></windowset></root>"), out errors, Guid.Empty);
                 Assert.Equal(PKConversionErrorLevels.Warning, errors["The question COLOR has no answer PURPLE."]);
                 Assert.Equal("Double Hung, White", line.LineItems[0].Description);
             }
