@@ -1,4 +1,5 @@
 using System.Collections;
+using System.Globalization;
 using System.IO;
 using System.Xml;
 using TormeVex;
@@ -37,26 +38,43 @@ namespace WeltaRia.PKTestHarness
             }
         }
 
-        /// <summary>The sub-assembly as an Assembly element: its name and each workstation of its route (ID, name, department, sequence).</summary>
+        /// <summary>
+        /// The sub-assembly as an Assembly element in the form 211's scheduler reads a work order's routings in
+        /// (LoadAssemblies: each value in its element's Value attribute): its name, report fields and each
+        /// workstation of its route (ID, name, capacities).
+        /// </summary>
         public static string GetSerialization(this SubAssembly subAssembly)
         {
             StringWriter text = new StringWriter();
             using (XmlWriter writer = XmlWriter.Create(text, new XmlWriterSettings { OmitXmlDeclaration = true, ConformanceLevel = ConformanceLevel.Fragment }))
             {
                 writer.WriteStartElement("Assembly");
-                writer.WriteAttributeString("Name", subAssembly.Name ?? string.Empty);
+                WriteValue(writer, "AssemblyName", subAssembly.Name);
+                WriteValue(writer, "ReportField1", subAssembly.ReportField1);
+                WriteValue(writer, "ReportField2", subAssembly.ReportField2);
+                WriteValue(writer, "ReportField3", subAssembly.ReportField3);
+                WriteValue(writer, "ReportField4", subAssembly.ReportField4);
+                writer.WriteStartElement("Workcenters");
                 foreach (Workstation workstation in subAssembly.WorkCenterSteps)
                 {
-                    writer.WriteStartElement("Workstation");
-                    writer.WriteAttributeString("ID", workstation.ID.ToString());
-                    writer.WriteAttributeString("Name", workstation.Name ?? string.Empty);
-                    writer.WriteAttributeString("Dept", workstation.Dept ?? string.Empty);
-                    writer.WriteAttributeString("Sequence", workstation.Sequence ?? string.Empty);
+                    writer.WriteStartElement("Workcenter");
+                    WriteValue(writer, "WorkcenterID", workstation.ID.ToString(CultureInfo.InvariantCulture));
+                    WriteValue(writer, "WorkcenterName", workstation.Name);
+                    WriteValue(writer, "MaxCapacity", workstation.MaxCapacity.ToString(CultureInfo.InvariantCulture));
+                    WriteValue(writer, "UsedCapacity", workstation.CapacityUsed.ToString(CultureInfo.InvariantCulture));
                     writer.WriteEndElement();
                 }
                 writer.WriteEndElement();
+                writer.WriteEndElement();
             }
             return text.ToString();
+        }
+
+        private static void WriteValue(XmlWriter writer, string name, string value)
+        {
+            writer.WriteStartElement(name);
+            writer.WriteAttributeString("Value", value ?? string.Empty);
+            writer.WriteEndElement();
         }
     }
 }

@@ -170,6 +170,18 @@ namespace PKTestHarness.Tests
         }
 
         [Fact]
+        public void CalculatedRoutingsAreReadByTheSchedulerAsAWorkOrdersRoutings()
+        {
+            var assembly = new ZALDETIA.SchedulerNET.SubAssembly { Name = "Frame" };
+            assembly.WorkCenterSteps.Add(new TormeVex.Scheduling.Workstation { ID = 4, Name = "Saw", MaxCapacity = 80.5, CapacityUsed = 2.5 });
+            var order = new TormeVex.Scheduling.WorkOrder { RoutingsXml = (string)typeof(FormNewTestHarness).GetMethod("CalculateRoutingsXML", Private).Invoke(m_oForm, new object[] { new System.Collections.ArrayList { assembly } }) };
+            Assert.True(new ZALDETIA.SchedulerNET.CallParadigm(null, null, null, null, null, null).LoadRoutings(ref order, false));
+            var read = (ZALDETIA.SchedulerNET.SubAssembly)order.Assemblies.Cast<object>().Single();
+            Assert.Equal("Frame", read.Name);
+            Assert.Equal(new[] { "4 Saw 80.5 2.5" }, read.WorkCenterSteps.Select(w => w.ID + " " + w.Name + " " + w.MaxCapacity + " " + w.CapacityUsed));
+        }
+
+        [Fact]
         public void UpdatePKRunsTheLineThroughTheConfiguratorAgain()
         {
             Assert.StartsWith("The line was updated to the latest PK.", Click("menuItemUpdatePK").Single());
