@@ -9,7 +9,7 @@ namespace WeltaRia
 {
     /// <summary>
     /// A line given as units of name/value pairs (NewLineItemMasterFromNameValuePairs, 272's "my build"): a unit names
-    /// its window set by the pair WindowsetID, as the line XML does, and its other pairs answer its questions.
+    /// its window set by the pair WindowsetID, and its other pairs answer its questions.
     /// </summary>
     public class FENMEROLineData
     {
