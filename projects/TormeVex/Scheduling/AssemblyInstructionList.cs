@@ -4,7 +4,7 @@ using System.Xml;
 
 namespace TormeVex.Scheduling
 {
-    /// <summary>An assembly's instructions. Serialized as "assemblyinstructions" holding one
+    /// <summary>An assembly's instructions. Serialized as "AssemblyInstructionList" (the element 288's view tag looks for) holding one
     /// "assemblyinstruction" element (name and value attributes) per instruction.</summary>
     public class AssemblyInstructionList : List<Instruction>
     {
@@ -12,7 +12,7 @@ namespace TormeVex.Scheduling
         {
             StringBuilder sb = new StringBuilder();
             XmlWriter writer = XmlWriter.Create(sb, XmlSettingHelper.GetSettings());
-            writer.WriteStartElement("assemblyinstructions");
+            writer.WriteStartElement("AssemblyInstructionList");
             foreach (Instruction instruction in this)
             {
                 writer.WriteStartElement("assemblyinstruction");
