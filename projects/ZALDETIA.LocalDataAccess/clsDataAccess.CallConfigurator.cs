@@ -14,6 +14,9 @@ namespace ZALDETIA.LocalDataAccess
     /// </summary>
     public partial class clsDataAccess
     {
+        /// <summary>The server's transformation releases, which the local store keeps; created on the first read when missing, as the reports' table.</summary>
+        private const string cTransformationPKInfoTable = "CREATE TABLE IF NOT EXISTS TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased DATETIME)";
+
         private const string VersionSelect = "SELECT Versions.VersionID, Versions.ConfiguratorID, Versions.PKVersion, Versions.IncrementalPKType, Versions.WorkingPath, Configurators.ConfiguratorType, " +
             "Configurators.ConfiguratorName, Configurators.AssemblyName, Configurators.ClassName, Versions.* FROM Versions INNER JOIN Configurators ON Configurators.ConfiguratorID = Versions.ConfiguratorID";
 
@@ -155,12 +158,14 @@ namespace ZALDETIA.LocalDataAccess
             lock (m_oLockObject)
             {
                 using (DbConnection connection = GetDBConnection())
-                using (DbCommand command = Command("SELECT PKVersion, BrandID, IsTransformationRelease, DateReleased FROM TransformationPKInfo WHERE IsTransformationRelease <> 0", connection, new object[0]))
-                using (DbDataReader reader = command.ExecuteReader())
                 {
-                    while (reader.Read())
-                        result.Add(new TransformationPKInfo { PKVersion = Convert.ToInt32(reader[0]), BrandID = Convert.ToInt32(reader[1]),
-                            IsTransformationRelease = Convert.ToBoolean(reader[2]), DateReleased = Convert.ToDateTime(reader[3]) });
+                    using (DbCommand create = Command(cTransformationPKInfoTable, connection, new object[0]))
+                        create.ExecuteNonQuery();
+                    using (DbCommand command = Command("SELECT PKVersion, BrandID, IsTransformationRelease, DateReleased FROM TransformationPKInfo WHERE IsTransformationRelease <> 0", connection, new object[0]))
+                    using (DbDataReader reader = command.ExecuteReader())
+                        while (reader.Read())
+                            result.Add(new TransformationPKInfo { PKVersion = Convert.ToInt32(reader[0]), BrandID = Convert.ToInt32(reader[1]),
+                                IsTransformationRelease = Convert.ToBoolean(reader[2]), DateReleased = Convert.ToDateTime(reader[3]) });
                 }
             }
             return result;

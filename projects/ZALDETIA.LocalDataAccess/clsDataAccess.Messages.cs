@@ -14,7 +14,7 @@ namespace ZALDETIA.LocalDataAccess
     /// </summary>
     public partial class clsDataAccess
     {
-        /// <summary>The local tables of the quotes' state, links, messages, excluded ship days and preset discount dates, created on the first connection when missing.</summary>
+        /// <summary>The local tables of the quotes' state, links, messages, excluded ship days, preset discount dates, projects and promotional prices, created on the first connection when missing.</summary>
         private static readonly string[] cLocalTables =
         {
             "CREATE TABLE IF NOT EXISTS Quotes (QuoteID GUID PRIMARY KEY, QuoteNumber TEXT, Status INT, DirtyBit INT)",
@@ -24,6 +24,8 @@ namespace ZALDETIA.LocalDataAccess
             "CREATE TABLE IF NOT EXISTS UsersToBrands (UserID GUID, BrandID INT)",
             "CREATE TABLE IF NOT EXISTS ExcludedDates (ID INTEGER PRIMARY KEY, ExcludedDay DATETIME)",
             "CREATE TABLE IF NOT EXISTS PresetDiscountEffectiveDates (PresetDiscountID GUID, Value REAL, StartDate DATETIME, EndDate DATETIME, LastUpdated DATETIME)",
+            "CREATE TABLE IF NOT EXISTS Projects (ProjectID INT, ProjectName TEXT, OpportunityID TEXT)",
+            "CREATE TABLE IF NOT EXISTS QuoteCustomerPriceItems (ClientID GUID, QuoteID GUID, ItemName TEXT, Price REAL)",
             cClientsTable,
             cProductGroupShippingBranchesTable,
             cUsersToClientsTable,

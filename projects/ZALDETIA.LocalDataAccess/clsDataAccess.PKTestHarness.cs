@@ -5,6 +5,9 @@ namespace ZALDETIA.LocalDataAccess
     /// <summary>What 272's test harness asks of the local store beside 016's calls.</summary>
     public partial class clsDataAccess
     {
+        /// <summary>The autoloader's DLL lists of the PK versions; created on the first read when missing, as the reports' table.</summary>
+        private const string cPKDLLListTable = "CREATE TABLE IF NOT EXISTS PKDLLList (ConfiguratorType INT, PKVersion INT, DLLListXML TEXT)";
+
         /// <summary>
         /// The PK version's DLL list XML as the autoloader keeps it in the local PKDLLList table (one row for a
         /// configurator type and PK version); empty when there is no row or no XML, as the server's form returns.
@@ -14,12 +17,16 @@ namespace ZALDETIA.LocalDataAccess
             lock (m_oLockObject)
             {
                 using (DbConnection connection = GetDBConnection())
-                using (DbCommand command = Command("SELECT DLLListXML FROM PKDLLList WHERE ConfiguratorType = @ConfiguratorType AND PKVersion = @PKVersion", connection,
-                    new object[] { "@ConfiguratorType", ConfiguratorType, "@PKVersion", PKVersion }))
-                using (DbDataReader reader = command.ExecuteReader())
                 {
-                    if (reader.Read() && !reader.IsDBNull(0))
-                        return reader.GetString(0);
+                    using (DbCommand create = Command(cPKDLLListTable, connection, new object[0]))
+                        create.ExecuteNonQuery();
+                    using (DbCommand command = Command("SELECT DLLListXML FROM PKDLLList WHERE ConfiguratorType = @ConfiguratorType AND PKVersion = @PKVersion", connection,
+                        new object[] { "@ConfiguratorType", ConfiguratorType, "@PKVersion", PKVersion }))
+                    using (DbDataReader reader = command.ExecuteReader())
+                    {
+                        if (reader.Read() && !reader.IsDBNull(0))
+                            return reader.GetString(0);
+                    }
                 }
             }
             return string.Empty;

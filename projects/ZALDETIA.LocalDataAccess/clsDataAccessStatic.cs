@@ -61,7 +61,7 @@ namespace ZALDETIA.LocalDataAccess
         {
             PKVendorList vendors = new PKVendorList();
             DataProviderType providerType;
-            using (DbConnection connection = AutoloaderDBFactory.OpenConnection(databasePath, out providerType))
+            using (DbConnection connection = OpenConnection(databasePath, cPKVendorsTable, out providerType))
             using (DbDataReader reader = AutoloaderDBFactory.GetCommand(providerType, "SELECT ID, BackendName, VendorStatus, DatabaseName FROM PKVendors WHERE VendorStatus = 1", connection).ExecuteReader())
             {
                 while (reader.Read())
@@ -76,12 +76,24 @@ namespace ZALDETIA.LocalDataAccess
             return vendors;
         }
 
+        /// <summary>The server's PK vendors and SQLite database list, which the local database keeps; their reads create them when missing, as the local store's tables (clsDataAccess).</summary>
+        private const string cPKVendorsTable = "CREATE TABLE IF NOT EXISTS PKVendors (ID INT, BackendName TEXT, VendorStatus INT, DatabaseName TEXT)";
+        private const string cSQLToAccessDatabaseInfoTable = "CREATE TABLE IF NOT EXISTS SQLToAccessDatabaseInfo (DBPath TEXT)";
+
+        private static DbConnection OpenConnection(string databasePath, string createTable, out DataProviderType providerType)
+        {
+            DbConnection connection = AutoloaderDBFactory.OpenConnection(databasePath, out providerType);
+            using (DbCommand create = AutoloaderDBFactory.GetCommand(providerType, createTable, connection))
+                create.ExecuteNonQuery();
+            return connection;
+        }
+
         /// <summary>The client-relative paths (DBPath) of the SQLite databases that SQLToAccessDatabaseInfo lists.</summary>
         public static List<string> GetSqlToAccessDatabaseInfoPaths(string databasePath)
         {
             List<string> paths = new List<string>();
             DataProviderType providerType;
-            using (DbConnection connection = AutoloaderDBFactory.OpenConnection(databasePath, out providerType))
+            using (DbConnection connection = OpenConnection(databasePath, cSQLToAccessDatabaseInfoTable, out providerType))
             using (DbDataReader reader = AutoloaderDBFactory.GetCommand(providerType, "SELECT DBPath FROM SQLToAccessDatabaseInfo", connection).ExecuteReader())
             {
                 while (reader.Read())
