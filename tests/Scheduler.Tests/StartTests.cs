@@ -49,6 +49,18 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void TheShippedConfigurationNamesTheMainWindow()
+        {
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "scheduler.config.enc"), Path.Combine(m_sFolder, "scheduler.config.enc"), true);
+            FormScheduler window;
+            string error = Program.Start(new[] { "planner", "secret", "_", "SkipAutoloader" }, m_sFolder, out window);
+
+            Assert.Null(error);
+            using (window)
+                Assert.Equal("Scheduler - planner", window.Text);
+        }
+
+        [Fact]
         public void AWrongPasswordStopsTheStart()
         {
             FormScheduler window;
