@@ -313,7 +313,11 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "QuoteService": QuoteService = sValue; break;
                 case "AutoloaderService": AutoloaderService = sValue; break;
                 case "WebAuthenticationKey": WebAuthenticationKey = sValue; break;
-                case "SQLServerConnectionString": SQLServerConnectionString = sValue; break;
+                // The other configurations' readers (040, 058, 096, 126) spell it so, with 040's, 058's and 096's misspelling.
+                case "SQLServerConnectionString":
+                case "SqlServerConnectionString":
+                case "SqlSeverConnectionString":
+                    SQLServerConnectionString = sValue; break;
                 case "DisableConnectivityTestPrompt": DisableConnectivityTestPrompt = bValue; break;
                 case "AllowDataCaching": AllowDataCaching = bValue; break;
                 case "ReportOptionsTitle": ReportOptionsTitle = sValue; break;

@@ -80,6 +80,15 @@ namespace ZALDETIA.ApplicationConfiguration.Tests
             Assert.Equal(2, config.GrossMarginRoundingPrecision);
         }
 
+        /// <summary>The server database's connection string under the name the product's other configuration readers give it.</summary>
+        [Fact]
+        public void Constructor_ReadsTheServerConnectionStringAsTheOtherConfigurationsSpellIt()
+        {
+            clsApplicationConfiguration config = Load("<configuration />", "<configuration><config SqlServerConnectionString=\"Server=a\" /></configuration>");
+
+            Assert.Equal("Server=a", config.SQLServerConnectionString);
+        }
+
         [Fact]
         public void ResourceSchedulingConfiguration_CombinesConfigurePointAndSharedConfig()
         {
