@@ -30,7 +30,7 @@ namespace ZALDETIA.Autoloader.Tests
             File.WriteAllText(Path.Combine(m_sRoot, "autoloader.config"),
                 "<autoloader><log LogFileName=\"autoloader.log\" />"
                 + "<servers RemoteServer1=\"http://127.0.0.1:" + port + "\" AutoloaderService=\"/AutoloaderServices.asmx\""
-                + " SecureService=\"/SecureServices.asmx\" AccessConnectionString=\"\"" + settings + " /></autoloader>");
+                + " SecureService=\"/SecureServices.asmx\"" + settings + " /></autoloader>");
         }
 
         private string Log()
