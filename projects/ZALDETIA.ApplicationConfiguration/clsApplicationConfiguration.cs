@@ -119,7 +119,12 @@ namespace ZALDETIA.ApplicationConfiguration
         public XmlElement CustomXML { get; private set; }
         /// <summary>How many days from today a ship date may be chosen.</summary>
         public int ShipDateRestrictionMaxShipDateFromTodayDays { get; private set; }
-        public string TerminalServerDatabaseDirectory { get; private set; }
+        /// <summary>
+        /// The user's own folder in a terminal session, as 040's and 058's readers of the setting give it: the
+        /// user's subfolder (USERNAME) of the configured folder, without a trailing backslash; the user's profile
+        /// (USERPROFILE) when no file sets it.
+        /// </summary>
+        public string TerminalServerDatabaseDirectory { get; private set; } = Environment.GetEnvironmentVariable("USERPROFILE");
         public bool UseSharedAppFolderForTerminalServices { get; private set; }
         public SharedDatabasesForTerminalServices SharedDatabasesForTerminalServices { get; private set; }
         public int TerminalServicesSharedPKDatabaseMinimumPKVersion { get; private set; }
@@ -342,7 +347,15 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "DisplayWarningsOnPKUpdate": DisplayWarningsOnPKUpdate = bValue; break;
                 case "UseProductGroupDates": UseProductGroupDates = bValue; break;
                 case "ShipDateRestrictionMaxShipDateFromTodayDays": if (bIsInt) ShipDateRestrictionMaxShipDateFromTodayDays = iValue; break;
-                case "TerminalServerDatabaseDirectory": TerminalServerDatabaseDirectory = sValue; break;
+                case "TerminalServerDatabaseDirectory":
+                    if (sValue.Length > 0)
+                    {
+                        string sUserName = Environment.GetEnvironmentVariable("USERNAME");
+                        TerminalServerDatabaseDirectory = string.IsNullOrEmpty(sUserName) ? sValue : Path.Combine(sValue, sUserName);
+                        if (TerminalServerDatabaseDirectory.EndsWith("\\"))
+                            TerminalServerDatabaseDirectory = TerminalServerDatabaseDirectory.Substring(0, TerminalServerDatabaseDirectory.Length - 1);
+                    }
+                    break;
                 case "UseSharedAppFolderForTerminalServices": UseSharedAppFolderForTerminalServices = bValue; break;
                 case "SharedDatabasesForTerminalServices":
                     SharedDatabasesForTerminalServices eShared;

@@ -89,6 +89,24 @@ namespace ZALDETIA.ApplicationConfiguration.Tests
             Assert.Equal("Server=a", config.SQLServerConnectionString);
         }
 
+        /// <summary>The terminal server's database folder is the user's subfolder of the one set, as the PK tools' and the parts configurator's readers give it.</summary>
+        [Fact]
+        public void Constructor_GivesTheTerminalServerDatabaseDirectoryAsTheUsersSubfolder()
+        {
+            string sUserName = Environment.GetEnvironmentVariable("USERNAME");
+            Environment.SetEnvironmentVariable("USERNAME", "jdoe");
+            try
+            {
+                clsApplicationConfiguration config = Load("<configuration />", "<configuration><config TerminalServerDatabaseDirectory=\"/ts\" /></configuration>");
+
+                Assert.Equal(Path.Combine("/ts", "jdoe"), config.TerminalServerDatabaseDirectory);
+            }
+            finally
+            {
+                Environment.SetEnvironmentVariable("USERNAME", sUserName);
+            }
+        }
+
         [Fact]
         public void ResourceSchedulingConfiguration_CombinesConfigurePointAndSharedConfig()
         {
