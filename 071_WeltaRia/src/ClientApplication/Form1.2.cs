@@ -538,11 +538,8 @@ namespace WeltaRia.ClientApplication
                     AppObject.DataAccess.UnlockQuote(gQuoteID, AppObject.DataAccess.UserID);
                 }
 
-                // Only the millisecond, second and minute fields are differenced, so hours and
-                // days are ignored. Example: start 10:59:58.900, end 11:00:01.100 gives 100 - 900
-                // + 1000 * (1 - 58 + 60 * (0 - 59)) = -3,597,800 ms instead of 2,200. When the
-                // new-quote form never ran, both times are MinValue and the result is 0.
-                int endms = NewQuoteFormEndTime.Millisecond - NewQuoteFormStartTime.Millisecond + (1000 * (NewQuoteFormEndTime.Second - NewQuoteFormStartTime.Second + (60 * (NewQuoteFormEndTime.Minute - NewQuoteFormStartTime.Minute))));
+                // When the new-quote form never ran, both times are MinValue and the result is 0.
+                int endms = (int)(NewQuoteFormEndTime - NewQuoteFormStartTime).TotalMilliseconds;
                 // This record starts at StartTime shifted by the time the new-quote form was open,
                 // so that stretch is not counted in this row.
                 AppObject.InsertPerformanceRecordTimed(StartTime.AddMilliseconds(endms),
