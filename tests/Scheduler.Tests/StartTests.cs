@@ -75,5 +75,20 @@ namespace ZALDETIA.SchedulerNET.Tests
 
             Assert.StartsWith("The credentials server nosuchpipe did not answer", error);
         }
+
+        [Fact]
+        public void ACredentialsServerHandsTheUserAndPasswordItSignsInWith()
+        {
+            string serverID = "scheduler" + Guid.NewGuid().ToString("N");
+            var server = System.Threading.Tasks.Task.Run(() => new TormeVex.Credentials.NamedPipesCredentialsExchangeServer()
+                .WriteData(serverID, new TormeVex.Credentials.UserInfo { UserName = "planner", Password = "secret" }, 10000));
+            FormScheduler window;
+            string error = Program.Start(new[] { "_", "_", "_", "SkipAutoloader", "CredentialsServer:" + serverID }, m_sFolder, out window);
+            server.Wait();
+
+            Assert.Null(error);
+            using (window)
+                Assert.Contains("planner", window.Text);
+        }
     }
 }
