@@ -60,7 +60,7 @@ Partial Public Class WindowsetInitialSetup
         removeList = New ArrayList
 
         ' get all windowsets for custom check to make sure they did not add new ones
-        Dim windowsetList As ArrayList = CType(Me.DataAccess, IAppDataAccess).GetAllWindowsets()
+        Dim windowsetList As ArrayList = Me.DataAccess.GetAllWindowsets()
 
         Dim dontRemove As New ArrayList
         Dim isCGIMYQClient As Boolean = False

@@ -28,7 +28,7 @@ Partial Public Class WindowsetInitialSetup
         Dim VSAC As New WeltaRia.VSACommon
         windowgroup.AdditionalLinesIDs.Clear()
         Window.ParentCommon.AdditionalLinesIDs.Clear()
-        VSAC = CType(windowgroup.DataAccess, IAppDataAccess).GetCommonObject
+        VSAC = windowgroup.GetCommonObject
         VSAC.AvailableDiscounts = windowgroup.AvailableDiscounts
         VSAC.LongDescription = BothDescriptions
         VSAC.ShortDescription = BothDescriptions

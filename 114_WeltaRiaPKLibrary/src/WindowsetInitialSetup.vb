@@ -309,7 +309,7 @@ Partial Public Class WindowsetInitialSetup
         windowset.mulls.Clear()
 
         'add for vmulls
-        windowset.mulls = CType(windowset.DataAccess, IAppDataAccess).GetWindowSetVMulls(windowset.WSID, windowset.NumberWide, 1)
+        windowset.mulls = windowset.DataAccess.GetWindowSetVMulls(windowset.WSID, windowset.NumberWide, 1)
 
         ' Appends NumberHigh - 1 mulls per column. Example: 3 wide and 2 high gives 3 appended
         ' mulls; 1 high adds none.

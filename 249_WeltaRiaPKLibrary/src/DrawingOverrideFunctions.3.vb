@@ -49,7 +49,7 @@ Partial Public Class DrawingOverrideFunctions
 
         ' The slider parametric lays out the two lites. Frame size and start point come from
         ' the window, and the split is set to half.
-        Dim cgPj As Parametric = CType(CType(DataAccess, IAppDataAccess).GetParametric("Slider"), Parametric)
+        Dim cgPj As Parametric = CType(DataAccess.GetParametric("Slider"), Parametric)
         cgPj.AddParameter("Frame Width", SourceWindow.Width)
         cgPj.AddParameter("Frame Height", SourceWindow.Height)
         cgPj.AddParameter("StartX", SourceWindow.StartX)

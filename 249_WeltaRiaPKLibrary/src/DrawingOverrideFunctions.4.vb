@@ -29,7 +29,7 @@ Partial Public Class DrawingOverrideFunctions
 
         ' The same "TripleSlider" parametric is used for the swinging (hybrid) and the sliding
         ' branches. Only the offsets passed in differ.
-        Dim TripleSliderWindow As Parametric = CType(DataAccess, IAppDataAccess).GetParametric("TripleSlider")
+        Dim TripleSliderWindow As Parametric = DataAccess.GetParametric("TripleSlider")
         TripleSliderWindow.AddParameter("Frame Width", SourceWindow.Width)
         TripleSliderWindow.AddParameter("Frame Height", SourceWindow.Height)
         TripleSliderWindow.AddParameter("StartX", SourceWindow.StartX)

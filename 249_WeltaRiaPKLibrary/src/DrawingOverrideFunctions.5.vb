@@ -37,7 +37,7 @@ Partial Public Class DrawingOverrideFunctions
 
         ' The parametric gets the frame size and start point here. Every glass figure is added to
         ' it later, once the member sizes are settled.
-        QuadDoorParametric = CType(DataAccess, IAppDataAccess).GetParametric("QuadDoor")
+        QuadDoorParametric = DataAccess.GetParametric("QuadDoor")
 
         QuadDoorParametric.AddParameter("Frame Width", SourceWindow.Width)
 

@@ -302,7 +302,7 @@ Partial Public Class WindowDimensionLogic
         ' Looked up by ShortDescription. When DataAccess or SourceWindow is missing, an empty list
         ' is returned rather than Nothing.
         If Not Me Is Nothing AndAlso Not Me.DataAccess Is Nothing AndAlso Not SourceWindow Is Nothing Then
-            Return CType(Me.DataAccess, IAppDataAccess).GetWindowCallSizeAnswers(SourceWindow.ShortDescription)
+            Return Me.DataAccess.GetWindowCallSizeAnswers(SourceWindow.ShortDescription)
         End If
 
         Return New CallWidthToCallHeightList

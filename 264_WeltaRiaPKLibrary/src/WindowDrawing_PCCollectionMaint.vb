@@ -146,7 +146,7 @@ Partial Public Class WindowDrawing
                 End If
             End If
 
-            myEntryDoor = CType(DataAccess, IAppDataAccess).GetParametric(strParaName)
+            myEntryDoor = DataAccess.GetParametric(strParaName)
 
             '''' <remarks>
             '''' Create the Dimension Parameter, then
@@ -739,7 +739,7 @@ Partial Public Class WindowDrawing
                 ' operation, whatever the product type.
                 Dim strParaName As String = "EntryDoor"
 
-                myEntryDoor = CType(DataAccess, IAppDataAccess).GetParametric(strParaName)
+                myEntryDoor = DataAccess.GetParametric(strParaName)
 
                 myEntryDoor = Drawing_AddDimensionParameters(SourceWindow, myEntryDoor)
 

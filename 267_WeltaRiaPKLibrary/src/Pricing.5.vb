@@ -195,7 +195,7 @@ Partial Public Class Pricing
         If oCommon.paradigmPerformanceList IsNot Nothing Then
             If oCommon.paradigmPerformanceList.Count > 0 Then
                 ' AppPath is joined without a separator, so it must already end with one.
-                Dim Path As String = CType(Me.DataAccess, IAppDataAccess).AppPath & "Source\Output\"
+                Dim Path As String = Me.DataAccess.AppPath & "Source\Output\"
                 ' Quotes with no user number all append to the same "xxx" file.
                 Dim quoteNumber As String = "xxx"
                 If oCommon.WindowSets.Count > 0 Then

@@ -37,6 +37,5 @@ namespace WeltaRia.Data
         Guid GetWindowStandardGroupID(Guid StandardID);
         object GetStandardGroup(Guid GroupID);
         int GetStandardWSID(Guid StandardID);
-        List<TransformationMapping> GetTransformationMappings(List<int> SourceWSIDs);
     }
 }

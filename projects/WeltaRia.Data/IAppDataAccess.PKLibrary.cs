@@ -16,11 +16,5 @@ namespace WeltaRia.Data
 
         /// <summary>The manufacturer's base lead time, in days.</summary>
         int GetBaseLeadTime();
-
-        /// <summary>The call sizes of the units of that short description.</summary>
-        WeltaRia.CallWidthToCallHeightList GetWindowCallSizeAnswers(string ShortDescription);
-
-        /// <summary>A new instance of the parametric of that class.</summary>
-        object GetParametric(string Class);
     }
 }

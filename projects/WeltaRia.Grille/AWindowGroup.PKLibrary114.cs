@@ -10,6 +10,12 @@ namespace WeltaRia
 
         /// <summary>The discounts the group's lines may take.</summary>
         public TormeVex.NameValue.clsNamefValueList AvailableDiscounts { get; set; } = new TormeVex.NameValue.clsNamefValueList();
+
+        /// <summary>A new common, set up by the group's data access.</summary>
+        public object GetCommonObject()
+        {
+            return DataAccess.GetCommonObject();
+        }
     }
 
     public abstract partial class AVSACommon

@@ -141,6 +141,32 @@ Public Class DimensionLineTests
             Return Nothing
         End Function
 
+        Public Function GetWindowCallSizeAnswers(ByVal ShortDescription As String) As WeltaRia.CallWidthToCallHeightList Implements WeltaRia.Data.IDataAccess.GetWindowCallSizeAnswers
+            Return Nothing
+        End Function
+
+        Public Function GetParametric(ByVal [Class] As String) As Object Implements WeltaRia.Data.IDataAccess.GetParametric
+            Return Nothing
+        End Function
+
+        Public Function GetWindowSetVMulls(ByVal WSID As Integer, ByVal NumberWide As Integer, ByVal NumberHigh As Integer) As Object Implements WeltaRia.Data.IDataAccess.GetWindowSetVMulls
+            Return Nothing
+        End Function
+
+        Public Function GetCommonObject() As Object Implements WeltaRia.Data.IDataAccess.GetCommonObject
+            Return Nothing
+        End Function
+
+        Public Function GetAllWindowsets() As ArrayList Implements WeltaRia.Data.IDataAccess.GetAllWindowsets
+            Return Nothing
+        End Function
+
+        Public Function GetTransformationMappings(ByVal SourceWSIDs As System.Collections.Generic.List(Of Integer)) As System.Collections.Generic.List(Of WeltaRia.Data.TransformationMapping) Implements WeltaRia.Data.IDataAccess.GetTransformationMappings
+            Return Nothing
+        End Function
+
+        Public ReadOnly Property AppPath As String = "" Implements WeltaRia.Data.IDataAccess.AppPath
+
         Public Function GetMullWindowGroupClass(ByVal WrapID As Integer) As Object Implements WeltaRia.Data.IDataAccess.GetMullWindowGroupClass
             Return Nothing
         End Function

@@ -34,6 +34,13 @@ namespace WeltaRia.ZALRAZO.Tests
             public object GetMullWindowGroupClass(int WrapID) { return null; }
             public object GetMullWindowGroup(int WrapID, int WID, int WSID) { return null; }
             public object GetPKLibrary(int ID, string ClassName) { return null; }
+            public CallWidthToCallHeightList GetWindowCallSizeAnswers(string ShortDescription) { return null; }
+            public object GetParametric(string Class) { return null; }
+            public object GetWindowSetVMulls(int WSID, int NumberWide, int NumberHigh) { return null; }
+            public object GetCommonObject() { return null; }
+            public System.Collections.ArrayList GetAllWindowsets() { return null; }
+            public System.Collections.Generic.List<WeltaRia.Data.TransformationMapping> GetTransformationMappings(System.Collections.Generic.List<int> SourceWSIDs) { return null; }
+            public string AppPath { get { return ""; } }
             public ArrayList GetStainedGlassList() { return Glasses; }
             public int PKVersion { get { return 0; } }
             public string PKPath { get { return ""; } }
