@@ -311,11 +311,11 @@ Partial Public Class WindowDimensionLogic
         End If
 
         If radiusModified Then
-            Dim TempADP As AAdvacnedDrawingParametric = TryCast(SourceWindow.ADP, AAdvacnedDrawingParametric)
+            Dim TempADP As AAdvacnedDrawingParametric = GetADP(SourceWindow)
             If Not IsNothing(TempADP) Then
                 ' This is generated from the window that changed, before SourceWindow is moved to
                 ' its root.
-                TempADP.GenerateFromWindow(SourceWindow)
+                GenerateFromWindow(SourceWindow)
                 ' SourceWindow is ByVal, so walking up to the root does not change the caller's
                 ' reference. The size test below uses the root window.
                 While Not SourceWindow.ParentWindow Is Nothing

@@ -289,14 +289,14 @@ Partial Public Class WindowDimensionLogic
 
 
         If Me Is Nothing Then
-            CommonConstants.bMeIsnothing = True
+            bMeIsnothing = True
         End If
         If Not Me Is Nothing AndAlso Me.DataAccess Is Nothing Then
-            CommonConstants.bDataAccessIsnothing = True
+            bDataAccessIsnothing = True
         End If
 
         If SourceWindow Is Nothing Then
-            CommonConstants.bSourceWindowIsnothing = True
+            bSourceWindowIsnothing = True
         End If
 
         ' Looked up by ShortDescription. When DataAccess or SourceWindow is missing, an empty list

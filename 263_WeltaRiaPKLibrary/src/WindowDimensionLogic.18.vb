@@ -400,7 +400,7 @@ Partial Public Class WindowDimensionLogic
            Dim sEntryType As String
            Dim FlankerWidth As Single
            OAWidth = BB_GetOAWidth(Windowset)
-		Dim Angle As Single = CommonConstants.BB_GetAngleofDeflection(Windowset, True)
+		Dim Angle As Single = BB_GetAngleofDeflection(Windowset, True)
            sEntryType = BB_GetDimensionalEntryTypeAnswer(Windowset)
            'get flanker width
            If sEntryType = "Overall Width, Projection, Angle" Then
@@ -429,7 +429,7 @@ Partial Public Class WindowDimensionLogic
            Dim ProjectionAddon As Single
            ' Entry types other than the two below leave -99, which callers treat as no value.
            Dim result As Single = -99
-           Angle = CommonConstants.BB_GetAngleofDeflection(windowset, True)
+           Angle = BB_GetAngleofDeflection(windowset, True)
            Projection = BB_GetProjection(windowset)
 
            'get values if They exist
@@ -456,7 +456,7 @@ Partial Public Class WindowDimensionLogic
            Dim Angle As Single
            Dim CenterWidth As Single
            Dim IndividualWidth As Single
-           Angle = CommonConstants.BB_GetAngleofDeflection(windowset, True)
+           Angle = BB_GetAngleofDeflection(windowset, True)
            result = -99
            'Get values if They exist
            If BB_IsBay(windowset) Then
@@ -485,7 +485,7 @@ Partial Public Class WindowDimensionLogic
                    result = BB_CalculateBowBasedDistance(windowset, IndividualWidth, True)
                    If BB_DoOutsideFramesTouch(windowset) Then
                        ' We then add the flankDistance to the frame projection
-                       result = result + (IndividualFrameDepth * Math.Sin(CommonConstants.BB_GetEdgeAngle(windowset, True)))
+                       result = result + (IndividualFrameDepth * Math.Sin(BB_GetEdgeAngle(windowset, True)))
 
                    End If
                End If
@@ -504,7 +504,7 @@ Partial Public Class WindowDimensionLogic
            CenterWidth = BB_GetCenterWidth(windowset)
            result = -99
            If CenterWidth > 0 And OAWidth > 0 And FlankerWidth > 0 Then
-               Dim tmpAngle As Single = CommonConstants.BB_GetAngleofDeflection(windowset, True)
+               Dim tmpAngle As Single = BB_GetAngleofDeflection(windowset, True)
                ' Angle from the law of cosines shape of a bay, returned in degrees and without
                ' the horizontal addons; for example overall 100, center 50 and flanker 50 give
                ' Acos(0.5), which is 60 degrees. A ratio outside -1 to 1 gives NaN, which the
@@ -540,7 +540,7 @@ Partial Public Class WindowDimensionLogic
            Dim FlankerWidth As Single
            Dim CenterWidth As Single
            Dim IndividualWidth As Single
-           Angle = CommonConstants.BB_GetAngleofDeflection(Windowset, True)
+           Angle = BB_GetAngleofDeflection(Windowset, True)
            result = 0
            'get flanker width
            If BB_IsBay(Windowset) Then
@@ -626,7 +626,7 @@ Partial Public Class WindowDimensionLogic
            ' Window searching index
            Dim Index As Integer
            Dim Angle As Single
-           Angle = CommonConstants.BB_GetAngleofDeflection(windowset, True)
+           Angle = BB_GetAngleofDeflection(windowset, True)
            NonAddonOAWidth = BB_GetOAWidth(windowset)
            ' addWidth is the horizontal addons on both sides of the windowset
            addWidth = 2 * BB_GetOAWidthHorizontalAddons(windowset)

@@ -24,7 +24,7 @@ Partial Public Class WindowDimensionLogic
       With windowset.Windows(0)
         LookupSeriesBackendName = .SeriesName
         LookupScopeName = .ProductConfiguration.ToString & "::" & windowset.NumberWide & "::" &
-                                               CommonConstants.BB_GetAngleofDeflection(windowset, False)
+                                               BB_GetAngleofDeflection(windowset, False)
         LookupOffsetName = OffsetName
 
         ' The cache key is built from the most specific scope. A value found by a later fallback
@@ -485,10 +485,10 @@ Partial Public Class WindowDimensionLogic
       Dim SeriesName As String = windowset.Windows(0).SeriesName
 
       Dim NumberOfSides As Integer = CInt(BB_ReturnNumberOfSides(windowset))
-      Dim AngleOfDeflection As Single = CommonConstants.BB_GetAngleofDeflection(windowset, False)
+      Dim AngleOfDeflection As Single = BB_GetAngleofDeflection(windowset, False)
 
-      Dim LeftEdgeAngle As Single = CommonConstants.BB_GetEdgeAngle(windowset, False)
-      Dim RightEdgeAngle As Single = CommonConstants.BB_GetEdgeAngle(windowset, True)
+      Dim LeftEdgeAngle As Single = BB_GetEdgeAngle(windowset, False)
+      Dim RightEdgeAngle As Single = BB_GetEdgeAngle(windowset, True)
 
       Dim FrameDepth As Single = BB_ReturnFrameDepth(windowset)
       Dim SetBackDistance As Single = BB_ReturnSetBackDistance(windowset)
@@ -632,8 +632,8 @@ Partial Public Class WindowDimensionLogic
 
       Dim OverallOffset As Single = 0
 
-      Dim AngleOfDeflection As Single = CommonConstants.BB_GetAngleofDeflection(windowset, False)
-      Dim EdgeAngle As Single = CommonConstants.BB_GetEdgeAngle(windowset, True)
+      Dim AngleOfDeflection As Single = BB_GetAngleofDeflection(windowset, False)
+      Dim EdgeAngle As Single = BB_GetEdgeAngle(windowset, True)
 
       Dim SeriesName As String = windowset.Windows(0).SeriesName
 
