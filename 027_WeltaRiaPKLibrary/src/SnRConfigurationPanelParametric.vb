@@ -186,12 +186,12 @@ Public Class SnRConfigurationPanelParametric
         End Set
     End Property
 
-    Private oParentSlab As StileAndRailSlab = Nothing
-    Public Property ParentSlab() As StileAndRailSlab
+    Private oParentSlab As StileAndRail.StileAndRailSlab = Nothing
+    Public Property ParentSlab() As StileAndRail.StileAndRailSlab
         Get
             Return Me.oParentSlab
         End Get
-        Set(ByVal value As StileAndRailSlab)
+        Set(ByVal value As StileAndRail.StileAndRailSlab)
             Me.oParentSlab = value
             OnPropertyChanged("ParentSlab")
         End Set
@@ -347,7 +347,7 @@ Public Class SnRConfigurationPanelParametric
 
     End Sub
 
-    Public Function GetParentDoorSystem() As StileAndRailDoorSystem
+    Public Function GetParentDoorSystem() As StileAndRail.StileAndRailDoorSystem
 
         If Not IsNothing(Me.ParentSlab) Then
             ' Walks upward: ParentSlab first, otherwise the parent configuration panel. The

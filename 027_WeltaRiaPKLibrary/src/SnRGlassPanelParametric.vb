@@ -284,14 +284,14 @@ Public Class SnRGlassPanelParametric
         oNewGlass.Width = oGlassDetail.Width
         oNewGlass.Height = oGlassDetail.Height
         oNewGlass.GlassShape = oGlassDetail.Shape
-        For Each oComponent As IComponent In oGlassDetail.Components
+        For Each oComponent As Objects.IComponent In oGlassDetail.Components
             oNewGlass.GlassSegments.Add(oComponent.GenerateSegment)
         Next
         oNewGlass.DOStartX = oDLODetail.StartX
         oNewGlass.DOStartY = oDLODetail.StartY
         oNewGlass.DOWidth = oDLODetail.Width
         oNewGlass.DOHeight = oDLODetail.Height
-        For Each oComponent As IComponent In oDLODetail.Components
+        For Each oComponent As Objects.IComponent In oDLODetail.Components
             oNewGlass.DOSegments.Add(oComponent.GenerateSegment)
         Next
 
@@ -309,13 +309,13 @@ Public Class SnRGlassPanelParametric
         SourceGlass.Height = oGlassDetail.Height
         SourceGlass.GlassShape = oGlassDetail.Shape
         SourceGlass.GlassSegments.Clear()
-        For Each oComponent As IComponent In oGlassDetail.Components
-            Dim oNewComponent As IComponent = oComponent
+        For Each oComponent As Objects.IComponent In oGlassDetail.Components
+            Dim oNewComponent As Objects.IComponent = oComponent
             ' A radius with a negative sweep is replaced by its reversed form before its segment
             ' is made.
-            If oComponent.ComponentType = ComponentTypes.Radius AndAlso CType(oComponent, RadiusComponent).SweepAngle < 0 Then
+            If oComponent.ComponentType = Objects.ComponentTypes.Radius AndAlso CType(oComponent, Objects.RadiusComponent).SweepAngle < 0 Then
                 'make sure its always a positive radius
-                oNewComponent = CType(oComponent, RadiusComponent).GenerateReverseLine
+                oNewComponent = CType(oComponent, Objects.RadiusComponent).GenerateReverseLine
             End If
             SourceGlass.GlassSegments.Add(oNewComponent.GenerateSegment)
         Next
@@ -324,11 +324,11 @@ Public Class SnRGlassPanelParametric
         SourceGlass.DOWidth = oDLODetail.Width
         SourceGlass.DOHeight = oDLODetail.Height
         SourceGlass.DOSegments.Clear()
-        For Each oComponent As IComponent In oDLODetail.Components
-            Dim oNewComponent As IComponent = oComponent
-            If oComponent.ComponentType = ComponentTypes.Radius AndAlso CType(oComponent, RadiusComponent).SweepAngle < 0 Then
+        For Each oComponent As Objects.IComponent In oDLODetail.Components
+            Dim oNewComponent As Objects.IComponent = oComponent
+            If oComponent.ComponentType = Objects.ComponentTypes.Radius AndAlso CType(oComponent, Objects.RadiusComponent).SweepAngle < 0 Then
                 'make sure its always a positive radius
-                oNewComponent = CType(oComponent, RadiusComponent).GenerateReverseLine
+                oNewComponent = CType(oComponent, Objects.RadiusComponent).GenerateReverseLine
             End If
             SourceGlass.DOSegments.Add(oNewComponent.GenerateSegment)
         Next

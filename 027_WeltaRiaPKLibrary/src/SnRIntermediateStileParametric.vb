@@ -137,7 +137,7 @@ Public Class SnRIntermediateStileParametric
         oTempStile.CopyFromExisting(Me)
         ' This maps the copy's start point onto (XLocation, YLocation). For example, a start
         ' of (10, 4) with a location of (0, 0) shifts every point by (-10, -4).
-        oTempStile.Translate(New PointD(oTempStile.StartX, oTempStile.StartY), New PointD(XLocation, YLocation))
+        oTempStile.Translate(New Parametrics.PointD(oTempStile.StartX, oTempStile.StartY), New Parametrics.PointD(XLocation, YLocation))
         oToReturn.AddRange(oTempStile.DrawMeLayers(Nothing))
 
         If DrawReporting Then

@@ -608,7 +608,7 @@ Partial Public Class WindowsetInitialSetup
 
 
             'Setting previous box for when importing other products that do not have previous box info
-            oMull.PreviousBox = New RectangleF(oMull.StartX, oMull.StartY, oMull.Width, oMull.Height)
+            oMull.PreviousBox = New ZALDETIA.Controls.RenderControl.ZALDETIARectangleF(oMull.StartX, oMull.StartY, oMull.Width, oMull.Height)
 
             'now started importing the mull options and questions
             If windowset.LibraryObject.ParadigmPlusAppConfig.UseExtendedMullDatabaseStructure Then

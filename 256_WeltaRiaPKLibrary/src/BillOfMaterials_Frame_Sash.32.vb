@@ -426,7 +426,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
     ''' appends a double quote as the inch mark.
     ''' </summary>
     Private Sub AddNewFractionalAssemblyInstruction(ByVal oAssembly As TormeVex.MultilevelBom, ByVal strInstructionName As String, ByVal sValue As Single)
-        Dim strFracIn As String = GeneralMath.ConvertDecimalToFraction(sValue, 0.015625) & Chr(34)
+        Dim strFracIn As String = ConvertDecimalToFraction(sValue, 0.015625) & Chr(34)
         ' A leading space from the converter is removed.
         If strFracIn.StartsWith(" ") Then strFracIn = strFracIn.Remove(0, 1)
         oAssembly.Instructions.Add(New MultilevelBomInstruction(strInstructionName & " (Fractional Inches)", strFracIn))

@@ -412,19 +412,19 @@ Partial Public Class BillOfMaterials
                                 ' Bar counts, radius bars, spokes and hub type come from this unit
                                 ' assembly's glass instructions, not from the grille questions
                                 ' above.
-                                Dim inNumWideGlass As MultilevelBomInstruction = oAssembly.Instructions("Number Wide - Glass")
+                                Dim inNumWideGlass As BomInstruction = oAssembly.Instructions("Number Wide - Glass")
                                 Dim nNumBarsWide As Single = GetInstructionValues_Numeric(inNumWideGlass)
-                                Dim inNumHighGlass As MultilevelBomInstruction = oAssembly.Instructions("Number High - Glass")
+                                Dim inNumHighGlass As BomInstruction = oAssembly.Instructions("Number High - Glass")
                                 Dim nNumBarsHigh As Single = GetInstructionValues_Numeric(inNumHighGlass)
-                                Dim inHorBarThruVertGlass As MultilevelBomInstruction = oAssembly.Instructions("Horizontal Bars Run Through Vertical")
+                                Dim inHorBarThruVertGlass As BomInstruction = oAssembly.Instructions("Horizontal Bars Run Through Vertical")
                                 Dim strHorBarThruVert As String = GetInstructionValues(inHorBarThruVertGlass)
-                                Dim inBarThruGlass As MultilevelBomInstruction = oAssembly.Instructions("Bring Horizontal Bars Through - Right Glass")
+                                Dim inBarThruGlass As BomInstruction = oAssembly.Instructions("Bring Horizontal Bars Through - Right Glass")
                                 Dim strBarThruGlass As String = GetInstructionValues(inBarThruGlass)
-                                Dim inRadiusBars As MultilevelBomInstruction = oAssembly.Instructions("Number of Radius Bars - Glass")
+                                Dim inRadiusBars As BomInstruction = oAssembly.Instructions("Number of Radius Bars - Glass")
                                 Dim strRadiusBars As String = GetInstructionValues_Numeric(inRadiusBars)
-                                Dim inSpokes As MultilevelBomInstruction = oAssembly.Instructions("Number of Spokes - Glass")
+                                Dim inSpokes As BomInstruction = oAssembly.Instructions("Number of Spokes - Glass")
                                 Dim strSpokes As String = GetInstructionValues_Numeric(inSpokes)
-                                Dim inHubType As MultilevelBomInstruction = oAssembly.Instructions("Hub Type - Glass")
+                                Dim inHubType As BomInstruction = oAssembly.Instructions("Hub Type - Glass")
                                 Dim strHubType As String = GetInstructionValues(inHubType)
 
                                 AddNewPartInstruction(oPart, "EDI Divided Lites", strGrilleApp)
@@ -440,11 +440,11 @@ Partial Public Class BillOfMaterials
 
                         ' Coating and performance are added for every part, whether or not the
                         ' unit has grilles.
-                        Dim inInstructionPreserveCoatingNeat As MultilevelBomInstruction = oAssembly.Instructions("Glass Preserve / Neat+ Coating")
+                        Dim inInstructionPreserveCoatingNeat As BomInstruction = oAssembly.Instructions("Glass Preserve / Neat+ Coating")
                         strPreserveCoatingNeat = GetInstructionValues(inInstructionPreserveCoatingNeat)
                         AddNewPartInstruction(oPart, "EDI Glass Preserve / Neat+ Coating", strPreserveCoatingNeat)
 
-                        Dim inInstructionPerformance As MultilevelBomInstruction = oAssembly.Instructions("Performance")
+                        Dim inInstructionPerformance As BomInstruction = oAssembly.Instructions("Performance")
                         Dim strPerformance As String = GetInstructionValues(inInstructionPerformance)
                         AddNewPartInstruction(oPart, "EDI Performance", strPerformance)
                     Next

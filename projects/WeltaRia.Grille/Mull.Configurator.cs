@@ -3,6 +3,6 @@ namespace WeltaRia
     public partial class Mull
     {
         /// <summary>The mull's box before the group was drawn again (a series change carries it to the new mull).</summary>
-        public System.Drawing.RectangleF PreviousBox { get; set; }
+        public ZALDETIA.Controls.RenderControl.ZALDETIARectangleF PreviousBox { get; set; }
     }
 }

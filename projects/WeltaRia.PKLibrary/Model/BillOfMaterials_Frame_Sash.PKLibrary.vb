@@ -24,6 +24,11 @@ Partial Public Class BillOfMaterials_Frame_Sash
     ''' <summary>Whether a single dependent unit keeps its loose accessory groove fillers; nothing sets it.</summary>
     Private bIsDependent_Single As Boolean
 
+    ''' <summary>A measure as a fraction of an inch (TormeVex's GeneralMath), which piece 32 calls by its name alone.</summary>
+    Private Shared Function ConvertDecimalToFraction(ByVal value As Double, Optional ByVal tolerance As Double = 0.015625, Optional ByVal direction As GeneralMath.RoundDirection = GeneralMath.RoundDirection.Nearest) As String
+        Return GeneralMath.ConvertDecimalToFraction(value, tolerance, direction)
+    End Function
+
     ''' <summary>The mull pieces' form of AddNewAssembyInstruction: an instruction added to a list that a part takes later.</summary>
     Private Sub AddNewAssembyInstruction(ByVal oInstructions As MultilevelBomInstructionList, ByVal strInstructionName As String, ByVal strValue As String)
         oInstructions.Add(New MultilevelBomInstruction(strInstructionName, strValue))
