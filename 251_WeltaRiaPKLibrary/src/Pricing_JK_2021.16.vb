@@ -36,8 +36,8 @@ Partial Public Class Pricing_JK_2021
         Dim AddonNumber As String = "Yes"
         Dim StrAstragalType As String = ""
 
-        bIsLooseSash = CSSharedFunctions.CC_IsLooseSash(oWindow)
-        StrAstragalType = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Astragal Type", True, "")
+        bIsLooseSash = Me.CSSharedFunctions.CC_IsLooseSash(oWindow)
+        StrAstragalType = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Astragal Type", True, "")
 
         ' Returning Nothing from a Single function gives 0.
         If StrAstragalType = "" Then
@@ -52,7 +52,7 @@ Partial Public Class Pricing_JK_2021
 
         ' WindowHeight is an Object, so the comparisons below are late-bound and convert it to a
         ' number at run time.
-        WindowHeight = CSSharedFunctions.CustomValue("CalculateSashOSMHeight", oCommon, oWindow)
+        WindowHeight = Me.CSSharedFunctions.CustomValue("CalculateSashOSMHeight", oCommon, oWindow)
 
         If bIsLooseSash And (StrAstragalType.Contains("Wood") Or StrAstragalType.Contains("Aluminum")) Then
             If WindowHeight <= 96 Then
@@ -109,21 +109,21 @@ Partial Public Class Pricing_JK_2021
 
         Dim ProductTypeID As String = oWindow.ProductTypeID.ToString
 
-        SashPlough = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Sash Plough", True, "")
-        SpeciesForSash = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True, "")
-        SashSpecies = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Change Species", True, "")
-        SashPerformance = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Performance", "Performance", True, "")
+        SashPlough = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Sash Plough", True, "")
+        SpeciesForSash = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True, "")
+        SashSpecies = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Change Species", True, "")
+        SashPerformance = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Performance", "Performance", True, "")
 
-        bIsDoubleHung = CSSharedFunctions.CC_IsDoubleHung(oWindow)
-        bIsSingleHung = CSSharedFunctions.CC_IsSingleHung(oWindow)
-        bIsDoubleSlider = CSSharedFunctions.CC_IsDoubleSlider(oWindow)
-        bIsTripleSlider = CSSharedFunctions.CC_IsTripleSlider(oWindow)
-        bIsSashKit = CSSharedFunctions.CC_IsSashKit(oWindow)
-        bIsVinyl = CSSharedFunctions.CC_IsVinyl(oWindow)
-        bIsCompleteUnit = CSSharedFunctions.CC_IsCompleteUnit(oWindow)
-        bIsLooseSash = CSSharedFunctions.CC_IsLooseSash(oWindow)
-        bIsSashUpgradeAll = CSSharedFunctions.CC_IsSUAll(oWindow)
-        bIsSashUpgradeLeftandRight = CSSharedFunctions.CC_IsSULeftandRight(oWindow)
+        bIsDoubleHung = Me.CSSharedFunctions.CC_IsDoubleHung(oWindow)
+        bIsSingleHung = Me.CSSharedFunctions.CC_IsSingleHung(oWindow)
+        bIsDoubleSlider = Me.CSSharedFunctions.CC_IsDoubleSlider(oWindow)
+        bIsTripleSlider = Me.CSSharedFunctions.CC_IsTripleSlider(oWindow)
+        bIsSashKit = Me.CSSharedFunctions.CC_IsSashKit(oWindow)
+        bIsVinyl = Me.CSSharedFunctions.CC_IsVinyl(oWindow)
+        bIsCompleteUnit = Me.CSSharedFunctions.CC_IsCompleteUnit(oWindow)
+        bIsLooseSash = Me.CSSharedFunctions.CC_IsLooseSash(oWindow)
+        bIsSashUpgradeAll = Me.CSSharedFunctions.CC_IsSUAll(oWindow)
+        bIsSashUpgradeLeftandRight = Me.CSSharedFunctions.CC_IsSULeftandRight(oWindow)
 
         If SashPlough = "" Then
             Return Nothing
@@ -199,13 +199,13 @@ Partial Public Class Pricing_JK_2021
 
         Dim AddonNumber As String = "Yes"
 
-        StopProfileSelection = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Stop Profile", True, "")
-        UnitFrameTypeSelection = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True, "")
-        FrameTypeSelection = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Frame Type", True, "")
+        StopProfileSelection = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Stop Profile", True, "")
+        UnitFrameTypeSelection = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model", True, "")
+        FrameTypeSelection = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Frame Type", True, "")
 
-        bIsVistaLuxe = CSSharedFunctions.CC_IsVistaLuxe(oWindow)
-        bIsSwingingDoorTransom = CSSharedFunctions.CC_IsSwingingDoorTransom(oWindow)
-        bIsSlidingDoorTransom = CSSharedFunctions.CC_IsSlidingDoorTransom(oWindow)
+        bIsVistaLuxe = Me.CSSharedFunctions.CC_IsVistaLuxe(oWindow)
+        bIsSwingingDoorTransom = Me.CSSharedFunctions.CC_IsSwingingDoorTransom(oWindow)
+        bIsSlidingDoorTransom = Me.CSSharedFunctions.CC_IsSlidingDoorTransom(oWindow)
 
         ' Comparing a String to Nothing in VB treats Nothing as an empty string, so a blank answer
         ' also ends here.
@@ -272,14 +272,14 @@ Partial Public Class Pricing_JK_2021
 
         Dim AddonNumber As String = "Yes"
 
-        SashMaterial = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Sash Material", True, "")
-        SaddleMaterial = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Saddle Material", True, "")
-        IntExtSashFinish = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Exterior Sash Finish", True, "")
-        IntExtSashFinish2 = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Interior Sash Finish", True, "")
-        GlassSize = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Glass", "Glass Size", False, "")
-        PanelStyle = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Panel Style", False, "")
-        IsExteriorDoor = CSSharedFunctions.CC_IsExteriorDoor(oWindow)
-        IsNewKDoorPanels = CSSharedFunctions.CC_IsNewKDoorPanels(oWindow)
+        SashMaterial = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Sash Material", True, "")
+        SaddleMaterial = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Saddle Material", True, "")
+        IntExtSashFinish = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Exterior Sash Finish", True, "")
+        IntExtSashFinish2 = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Interior Sash Finish", True, "")
+        GlassSize = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Glass", "Glass Size", False, "")
+        PanelStyle = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Panel Style", False, "")
+        IsExteriorDoor = Me.CSSharedFunctions.CC_IsExteriorDoor(oWindow)
+        IsNewKDoorPanels = Me.CSSharedFunctions.CC_IsNewKDoorPanels(oWindow)
 
         ' An empty answer equals Nothing here, so a blank saddle material returns 0 just as "None"
         ' does.
@@ -435,9 +435,9 @@ Partial Public Class Pricing_JK_2021
 
         'Returns -1 for Client Interface Price Books
         Dim PriceBook As Integer = GetPriceBookID(oWindow.LibraryObject)
-        PanelGrain = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Panel Grain", True, "")
-        ExtraAddches = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Dentil Shelf", True, "")
-        IntExtSashFinish = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Exterior Sash Finish", True, "")
+        PanelGrain = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Panel Grain", True, "")
+        ExtraAddches = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Dentil Shelf", True, "")
+        IntExtSashFinish = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Species-Finish-Color", "Exterior Sash Finish", True, "")
 
         ' The discount is read from the outermost window even when no shelf is chosen. With no
         ' shelf and a nonzero discount the result is 0.
@@ -478,7 +478,7 @@ Partial Public Class Pricing_JK_2021
     Private Function HardwareBacksetPrice(ByVal oCommon As VSACommon, ByVal oWindow As Window) As Single
         Dim fPrice As Single = 0
         Dim iPricebookID = GetPriceBookID(oWindow.LibraryObject)
-        Dim sAnswer As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Backset", True, "")
+        Dim sAnswer As String = Me.CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Hardware-Accessories", "Backset", True, "")
         ' Only the 60 mm answer is charged, and the answer text itself is the lookup key. Every
         ' other answer prices at 0.
         If sAnswer = "60 mm" Then
