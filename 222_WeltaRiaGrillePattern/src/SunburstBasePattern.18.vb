@@ -95,7 +95,7 @@ Partial Public MustInherit Class SunburstBasePattern
                         ' Both angles are rounded to 4 and then 3 places, so only vertical
                         ' lines (90 or 270 degrees, within rounding) count. Of these, the
                         ' shortest is kept in oLineB.
-                        If System.Math.Round(System.Math.Round(SharedLibrary.DrawingHelpers.GetAngle(oLine), 4), 3) = System.Math.Round(System.Math.Round(Math.PI / 2, 4), 3) Or System.Math.Round(System.Math.Round(SharedLibrary.DrawingHelpers.GetAngle(oLine), 4), 3) = System.Math.Round(System.Math.Round(3 * Math.PI / 2, 4), 3) Then
+                        If System.Math.Round(System.Math.Round(DrawingHelpers.GetAngle(oLine), 4), 3) = System.Math.Round(System.Math.Round(Math.PI / 2, 4), 3) Or System.Math.Round(System.Math.Round(DrawingHelpers.GetAngle(oLine), 4), 3) = System.Math.Round(System.Math.Round(3 * Math.PI / 2, 4), 3) Then
                             If IsNothing(oLineB) Then oLineB = oLine
                             If oLine.Length < oLineB.Length Then oLineB = oLine
                         End If

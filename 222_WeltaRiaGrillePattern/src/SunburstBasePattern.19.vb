@@ -215,7 +215,7 @@ Partial Public MustInherit Class SunburstBasePattern
           For Each BS1 As WeltaRia.ISegment In SourceGlass.DOSegments
             If BS1.SegmentType = SegmentTypes.RadiusSegment Then
               radsegs(0) = BS1
-              segment_angle = SharedLibrary.DrawingHelpers.GetAngle(radsegs(0).CenterX, radsegs(0).CenterY, gb1.CenterX, gb1.CenterY)
+              segment_angle = GetAngle(radsegs(0).CenterX, radsegs(0).CenterY, gb1.CenterX, gb1.CenterY)
               radius = Math.Sqrt((gb1.CenterX - radsegs(0).CenterX) ^ 2 + (gb1.CenterY - radsegs(0).CenterY) ^ 2)
               AngleStart = radsegs(0).StartAngle
               AngleEnd = radsegs(0).EndAngle

@@ -1073,11 +1073,11 @@ Partial Public MustInherit Class SunburstBasePattern
                                 ' angle. Only one end per chord is adjusted.
                                 If applylayoutProperties.GlassShape = 12 Then
                                     If topSeg.StartY < oGlass.DOStartY Then
-                                        Dim tempAngle As Double = SharedLibrary.DrawingHelpers.GetAngle(topSeg.StartX, topSeg.StartY, topSeg.EndX, topSeg.EndY)
+                                        Dim tempAngle As Double = DrawingHelpers.GetAngle(topSeg.StartX, topSeg.StartY, topSeg.EndX, topSeg.EndY)
                                         topSeg.StartX = topSeg.StartX + ((oGlass.DOStartY - applylayoutProperties.TempStartY) / Math.Tan(tempAngle))
                                         topSeg.StartY = oGlass.DOStartY
                                     ElseIf topSeg.EndY < oGlass.DOStartY Then
-                                        Dim tempAngle As Double = SharedLibrary.DrawingHelpers.GetAngle(topSeg.StartX, topSeg.StartY, topSeg.EndX, topSeg.EndY)
+                                        Dim tempAngle As Double = DrawingHelpers.GetAngle(topSeg.StartX, topSeg.StartY, topSeg.EndX, topSeg.EndY)
                                         topSeg.EndX = topSeg.EndX + ((oGlass.DOStartY - applylayoutProperties.TempStartY) / Math.Tan(tempAngle))
                                         topSeg.EndY = oGlass.DOStartY
                                     End If
