@@ -1017,7 +1017,7 @@ Partial Public Class WindowDimensionFiltering
                     Dim slidingHeightFractionString As String = ""
                     Dim slidingHeightNumber As Single = 0
                     'Using Made width make sure that we can add a slider with the given height to fit in it.
-                    slidingHeightFractionString = LookupDimAttr(modelSeries, "2", SourceWindowset.Width, 0, Nothing)
+                    slidingHeightFractionString = LookupDimAttr(modelSeries, "2", SourceWindowset.Width)
                     If IsVinyl Then
                         Dim RadiusNumber As Single = CommonConstants.Frac2Num(slidingHeightFractionString)
                         ' The lookup value is read as a radius for vinyl and turned into an arc

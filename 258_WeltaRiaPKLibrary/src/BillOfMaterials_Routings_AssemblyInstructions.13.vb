@@ -18,7 +18,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         ' Declared outside the part loop, so a part with no Part Type instruction reuses the value
         ' from the previous part.
         Dim lcPartType As String = ""
-        Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", Nothing, oWindow)
+        Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", oWindow)
 
         ' Pocket prevention stays on unless this is a Windquest Double Hung, or the sash split is
         ' known and is neither Even nor 1/3 - 1/3 on a product other than Single Hung, Single
@@ -116,7 +116,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
     ''' the cut length itself.
     ''' </summary>
     Private Sub AddSawLoadLengthInstruction(ByVal oWindow As AWindow, ByVal oAssembly As MultilevelBom, ByVal oPart As MultilevelBomPart)
-        Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", Nothing, oWindow)
+        Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", oWindow)
         'Add Saw Load Length Instruction
         If oPart.Instructions("Cut Length") IsNot Nothing _
             AndAlso IsNumeric(oPart.Instructions("Cut Length").Value) Then
@@ -179,7 +179,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
     ''' </summary>
     Private Sub AddCartNameInstruction(ByVal oWindow As AWindow, ByVal oAssembly As MultilevelBom)
         If oAssembly.Name.Contains("Sash") Then
-            Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", Nothing, oWindow)
+            Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", oWindow)
             Dim loCartNameInst As New MultilevelBomInstruction("Cart Name", "")
 
             Select Case lcProductName
@@ -264,7 +264,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
     Private Sub AddCartNameInstruction_Teutonic_Forgent(ByVal oWindow As AWindow, ByVal oAssembly As MultilevelBom)
         Dim lcCartName As String = oAssembly.Name
         Dim lbIsDirectSet As Boolean = CC_IsForgentDirectSet(oWindow)
-        Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", Nothing, oWindow)
+        Dim lcProductName As String = CSSharedFunctions.CustomString("ReturnWindowProductName", oWindow)
         Dim lcWoodType As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model")
         Dim lcProfile As String = ""
         Dim lbIsRadiusHead As Boolean = CC_IsRadiusHead(oWindow)

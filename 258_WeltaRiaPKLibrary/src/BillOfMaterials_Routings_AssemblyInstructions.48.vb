@@ -172,7 +172,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                 Dim FinishColorInfoInt As MilenixSpeciesFinishColorInfo
 
                 Dim lstGlassSubUnits As New WindowList
-                lstGlassSubUnits.AddRange(CSSharedFunctions.FindSubUnits(oWindow, "Glass"))
+                lstGlassSubUnits.AddRange(CSSharedFunctions.GetSubUnits(oWindow, "Glass"))
 
                 Dim oGlassSubUnitPDLBelongsTo As AWindow = Nothing
 

@@ -88,7 +88,7 @@ Partial Public Class BillOfMaterials
         Dim LinkedPart As String
         ' BUAPP parts get neither a mill nor a legacy part number from this routine.
         If PartProfile <> "BUAPP" Then 'Due to an issue defined in the then current extrusion BOM template sheet, this would place a code in the first instruction for extrusions instruction "EDI Legacy Part Number".
-            If CStr(GetInstructionValues(oExtrusionTemplateInstructions.Item("Part Number"))) <> "" Then
+            If CStr(CheckForNothing(oExtrusionTemplateInstructions.Item("Part Number"))) <> "" Then
                 TempPartNumber = oExtrusionTemplateInstructions.Item("Part Number").Value
 
                 LinkedPart = GetInstructionValues(oPart.Instructions.Item("Linked Part"))
@@ -135,7 +135,7 @@ Partial Public Class BillOfMaterials
 
         'Find and advance the cut length instruction. If it is blank, its because we are cutting extrusions down for precut parts, so leave it blank.
 
-        If CStr(GetInstructionValues(oExtrusionTemplateInstructions.Item("Cut To Length"))) <> "" Then
+        If CStr(CheckForNothing(oExtrusionTemplateInstructions.Item("Cut To Length"))) <> "" Then
             If oExtrusionTemplateInstructions.Item("Cut To Length").Value = "True" Then 'This means it is supposed to be cut to length
 
                 ' A non-zero bevel replaces a square cut, so Bevel 1 = 3 with Cut Angle 1 = 90

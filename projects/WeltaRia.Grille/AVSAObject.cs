@@ -107,6 +107,13 @@ namespace WeltaRia
             return DataAccess.LookupDimAttr(Code, Group, Width, Height, ref ReturnCode);
         }
 
+        /// <summary>The attribute of a dimension table row for a width alone (a height of 0).</summary>
+        public string LookupDimAttr(string Code, string Group, float Width)
+        {
+            WeltaRia.Data.PricingReturnCodes ReturnCode = default(WeltaRia.Data.PricingReturnCodes);
+            return LookupDimAttr(Code, Group, Width, 0, ref ReturnCode);
+        }
+
         /// <summary>An attribute of table Group, found by its three keys.</summary>
         public string LookupAttribute(string Group, string Attr1, string Attr2, string Attr3)
         {

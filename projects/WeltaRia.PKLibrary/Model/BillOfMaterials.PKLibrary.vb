@@ -2,6 +2,11 @@
 
 Partial Public Class BillOfMaterials
 
+    ''' <summary>An instruction's value, "" when the template has no such instruction (as GetInstructionValues reads it); piece 88 calls it so.</summary>
+    Private Function CheckForNothing(ByVal oInstruction As MultilevelBomInstruction) As String
+        Return GetInstructionValues(oInstruction)
+    End Function
+
     ''' <summary>
     ''' An additional line's items applied to a common (as AdditionalLinesBOM moves the mull kits
     ''' and complementary items of the common's own and its mull group's lines to it): a copy of

@@ -20,6 +20,16 @@ Partial Public Class CSSharedFunctions
         Return Date.UtcNow.Add(TimeZone)
     End Function
 
+    ''' <summary>The sub-units of that name (FindSubUnits), as 258 asks a unit's glass.</summary>
+    Public Shared Function GetSubUnits(ByVal window As AWindow, ByVal name As String) As List(Of AWindow)
+        Return FindSubUnits(window, name)
+    End Function
+
+    ''' <summary>A unit's custom string with no common (258 asks the window's product name so).</summary>
+    Public Shared Function CustomString(ByVal FunctionName As String, ByVal oWindow As AWindow) As String
+        Return CustomString(FunctionName, Nothing, oWindow)
+    End Function
+
     ''' <summary>
     ''' A question's attribute on a unit: the back-end value of its current answer (as
     ''' GetQuestionCurrentBackEndValue reads it), "" when the group or question is missing.
