@@ -289,20 +289,20 @@ Partial Public Class WindowDimensionLogic
 
 
         If Me Is Nothing Then
-            CommonConstants.bMeIsnothing = True
+            bMeIsnothing = True
         End If
         If Not Me Is Nothing AndAlso Me.DataAccess Is Nothing Then
-            CommonConstants.bDataAccessIsnothing = True
+            bDataAccessIsnothing = True
         End If
 
         If SourceWindow Is Nothing Then
-            CommonConstants.bSourceWindowIsnothing = True
+            bSourceWindowIsnothing = True
         End If
 
         ' Looked up by ShortDescription. When DataAccess or SourceWindow is missing, an empty list
         ' is returned rather than Nothing.
         If Not Me Is Nothing AndAlso Not Me.DataAccess Is Nothing AndAlso Not SourceWindow Is Nothing Then
-            Return CType(Me.DataAccess, IAppDataAccess).GetWindowCallSizeAnswers(SourceWindow.ShortDescription)
+            Return Me.DataAccess.GetWindowCallSizeAnswers(SourceWindow.ShortDescription)
         End If
 
         Return New CallWidthToCallHeightList
