@@ -13,7 +13,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
     public class ScriptGeneratorTests
     {
         /// <summary>The editor's data access handing the generator its rules of one type from memory.</summary>
-        private class RulesInMemory : RealProxy
+        internal class RulesInMemory : RealProxy
         {
             public readonly Dictionary<SimpleRuleTypes, RuleDefinitionList> Rules = new Dictionary<SimpleRuleTypes, RuleDefinitionList>();
             public readonly Dictionary<int, string> Scripts = new Dictionary<int, string>();
@@ -85,17 +85,22 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
 
         private static WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering Compiled(string source)
         {
+            return (WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering)Compiled(source, "PKSample", "GeneratedScript_WindowQuestionFiltering");
+        }
+
+        private static object Compiled(string source, string rootNamespace, string className)
+        {
             string configurators = Path.Combine(Path.GetDirectoryName(typeof(ZALDETIA.CreateNewPK.VBNETCompile).Assembly.Location), @"Configurators\PP\PP1");
             Directory.CreateDirectory(configurators);
             foreach (Assembly framework in new[] { typeof(object).Assembly, typeof(Uri).Assembly, typeof(Microsoft.VisualBasic.Strings).Assembly, typeof(System.Drawing.Color).Assembly, typeof(System.Data.DataTable).Assembly, typeof(System.Xml.XmlDocument).Assembly, typeof(Enumerable).Assembly })
                 File.Copy(framework.Location, Path.Combine(configurators, Path.GetFileName(framework.Location)), true);
-            string project = "<Project><PropertyGroup><RootNamespace>PKSample</RootNamespace></PropertyGroup><ItemGroup>"
-                + string.Concat(new[] { "System.Drawing", "System.Data", "System.Xml", "System.Core", "WeltaRia.PKLibrary", "WeltaRia", "WeltaRia.Grille", "TormeVex", "WeltaRia.VSABase", "WeltaRia.Data", "ZALDETIA.Controls.RenderControl.Primes" }.Select(r => "<Reference Include=\"" + r + "\" />"))
+            string project = "<Project><PropertyGroup><RootNamespace>" + rootNamespace + "</RootNamespace></PropertyGroup><ItemGroup>"
+                + string.Concat(new[] { "System.Drawing", "System.Data", "System.Xml", "System.Core", "WeltaRia.PKLibrary", "WeltaRia.PKLibrary.NonCS", "WeltaRia", "WeltaRia.Grille", "TormeVex", "WeltaRia.VSABase", "WeltaRia.Data", "ZALDETIA.Controls.RenderControl.Primes" }.Select(r => "<Reference Include=\"" + r + "\" />"))
                 + "</ItemGroup></Project>";
             string output = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
             Directory.CreateDirectory(output);
             string library = new ZALDETIA.CreateNewPK.VBNETCompile(1020, false, true, true).CompileAndSave(source, project, "PKSample", output, null, null, false);
-            return (WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering)Activator.CreateInstance(Assembly.LoadFile(library).GetType("PKSample.GeneratedScript_WindowQuestionFiltering"));
+            return Activator.CreateInstance(Assembly.LoadFile(library).GetType(rootNamespace + "." + className));
         }
 
         /// <summary>A direct set unit whose Options group answers Color and offers Grid's Colonial.</summary>
