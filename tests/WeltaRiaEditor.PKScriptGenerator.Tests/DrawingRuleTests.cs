@@ -1,5 +1,8 @@
 using System;
+using System.Collections.Generic;
+using System.IO;
 using System.Reflection;
+using WeltaRia;
 using Xunit;
 
 namespace WeltaRiaEditor.PKScriptGenerator.Tests
@@ -9,20 +12,27 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
     {
         private static T Call<T>(string name, params object[] args)
         {
-            return (T)typeof(ScriptGeneratorTests).GetMethod(name, BindingFlags.NonPublic | BindingFlags.Static, null, Array.ConvertAll(args, a => a.GetType()), null).Invoke(null, args);
+            return (T)typeof(ScriptGeneratorTests).GetMethod(name, BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, args);
         }
 
         [Fact]
-        public void ASwitchParametricRuleNamesItsParametricWhereItsConditionHolds()
+        public void ASwitchParametricRuleCompiledAndLoadedThroughTheClassFactoryNamesItsParametricWhereItsConditionHolds()
         {
             var rule = Call<RuleDefinition>("HideColonialWhereWhite");
             rule.RuleType = SimpleRuleTypes.SwitchDrawingParametric;
             rule.ActionInformation = new SetParametricDrawingRuleAction { RuleActionID = 1, DrawingParametric = new DrawingParametric { BackendName = "Casement" } };
             var generator = new DrawingScriptGenerator(new GenerateScriptOptions(), (WeltaRiaEditor.Data.IEditorDataAccess)new ScriptGeneratorTests.RulesInMemory().GetTransparentProxy());
-            string script = generator.GenerateDrawingScript(generator.GenerateGeneratedDrawingScriptCompileUnit(new RuleDefinitionList { rule }, new System.Collections.Generic.List<RuleDefinitionList>(), new RuleDefinitionList(), new Version(1038, 0, 0, 0)));
+            string script = generator.GenerateDrawingScript(generator.GenerateGeneratedDrawingScriptCompileUnit(new RuleDefinitionList { rule }, new List<RuleDefinitionList>(), new RuleDefinitionList(), new Version(1038, 0, 0, 0)));
 
-            var drawing = (WeltaRia.PKLibrary.NonCS_DrawingLogic)Call<object>("Compiled", script, "WeltaRia.PKLibrary", "GeneratedScript_Drawing");
-            WeltaRia.AWindow white = Call<WeltaRia.AWindow>("Unit", "White"), bronze = Call<WeltaRia.AWindow>("Unit", "Bronze");
+            // The drawing entry (PK library 150) in a client folder's library folder, where the class factory looks for PK<ID>.dll.
+            string client = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
+            Directory.CreateDirectory(Path.Combine(client, "library"));
+            File.Copy(ScriptGeneratorTests.CompiledLibrary(script, "WeltaRia.PKLibrary", "PK150"), Path.Combine(client, "library", "PK150.dll"));
+            var factory = new TelvoTia();
+            factory.Initialize(false, null, client, "Company", client, null, (int)CompiledPKDLLTypes.VBNET, null, null, -1, false, false, string.Empty, false, false, PKCacheLogLevels.None, false);
+            var drawing = (WeltaRia.PKLibrary.NonCS_DrawingLogic)factory.GetObject("pklibrary", "150", "GeneratedScript_Drawing", 0);
+
+            AWindow white = Call<AWindow>("Unit", "White"), bronze = Call<AWindow>("Unit", "Bronze");
             var info = new WeltaRia.PKLibrary.DrawingInformation();
             drawing.GetParametricName(white, ref info);
             Assert.Equal("Casement", info.ParametricName);

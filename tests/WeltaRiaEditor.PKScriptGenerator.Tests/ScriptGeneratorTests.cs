@@ -85,10 +85,12 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
 
         private static WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering Compiled(string source)
         {
-            return (WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering)Compiled(source, "PKSample", "GeneratedScript_WindowQuestionFiltering");
+            string library = CompiledLibrary(source, "PKSample", "PKSample");
+            return (WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering)Activator.CreateInstance(Assembly.LoadFile(library).GetType("PKSample.GeneratedScript_WindowQuestionFiltering"));
         }
 
-        private static object Compiled(string source, string rootNamespace, string className)
+        /// <summary>The PK source compiled by 144's compile in a project of that root namespace; the library's file.</summary>
+        internal static string CompiledLibrary(string source, string rootNamespace, string assemblyName)
         {
             string configurators = Path.Combine(Path.GetDirectoryName(typeof(ZALDETIA.CreateNewPK.VBNETCompile).Assembly.Location), @"Configurators\PP\PP1");
             Directory.CreateDirectory(configurators);
@@ -99,8 +101,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
                 + "</ItemGroup></Project>";
             string output = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
             Directory.CreateDirectory(output);
-            string library = new ZALDETIA.CreateNewPK.VBNETCompile(1020, false, true, true).CompileAndSave(source, project, "PKSample", output, null, null, false);
-            return Activator.CreateInstance(Assembly.LoadFile(library).GetType(rootNamespace + "." + className));
+            return new ZALDETIA.CreateNewPK.VBNETCompile(1020, false, true, true).CompileAndSave(source, project, assemblyName, output, null, null, false);
         }
 
         /// <summary>A direct set unit whose Options group answers Color and offers Grid's Colonial.</summary>
