@@ -17,6 +17,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         {
             public readonly Dictionary<SimpleRuleTypes, RuleDefinitionList> Rules = new Dictionary<SimpleRuleTypes, RuleDefinitionList>();
             public readonly Dictionary<int, string> Scripts = new Dictionary<int, string>();
+            public RuleSupportRecords Support = new RuleSupportRecords { PriceMods = new PriceModList() };
 
             public RulesInMemory() : base(typeof(IEditorDataAccess)) { }
 
@@ -37,6 +38,8 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
                         break;
                     case "GetPKLibraryScript": Scripts.TryGetValue((int)args[0], out string script); result = script; break;
                     case "SavePKLibraryScript": Scripts[(int)args[1]] = (string)args[0]; break;
+                    case "GetPriceBooks": result = new PriceBookList { new PriceBook(1, "Retail") }; break;
+                    case "GetRuleSupportRecords": result = Support; break;
                     case "GetWindowQuestionOrder": case "GetWrappingQuestionOrder": case "GetGrilleAppQuestionOrder": result = 1; break;
                 }
                 return new ReturnMessage(result, args, args.Length, call.LogicalCallContext, call);

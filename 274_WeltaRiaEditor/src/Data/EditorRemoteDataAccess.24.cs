@@ -340,7 +340,7 @@ namespace WeltaRiaEditor.Data
                 else
                     conSQLCmd.Parameters.AddWithValue("ValuePriceModProperty", DBNull.Value);
 
-                if (priceAction.ValueStandardPricingVariable != StandardCalculations.None)
+                if (priceAction.ValueStandardPricingVariable != StandardCalculations.NotSet)
                     conSQLCmd.Parameters.AddWithValue("ValueStandardPricingVariable", priceAction.ValueStandardPricingVariable);
                 else
                     conSQLCmd.Parameters.AddWithValue("ValueStandardPricingVariable", DBNull.Value);

@@ -694,7 +694,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
             {
                 GeneratePricingActionCalculation(sb, ruleAction.ValuePricingVariable, ruleAction.TargetPriceMod);
             }
-            else if (ruleAction.ValueStandardPricingVariable != StandardCalculations.None)
+            else if (ruleAction.ValueStandardPricingVariable != StandardCalculations.NotSet)
             {
                 GeneratePricingActionStandardValue(sb, ruleAction.ValueStandardPricingVariable, ruleAction.TargetPriceMod, standardPKVersion);
             }
@@ -1302,7 +1302,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     // A range lookup first computes its input into fVal, from a standard value, a
                     // pricing variable or a price mod, whichever is set first. It then looks the
                     // table up with fVal as the key.
-                    if (pl.StandardCalculation != StandardCalculations.None)
+                    if (pl.StandardCalculation != StandardCalculations.NotSet)
                     {
                         GeneratePricingActionStandardValue(sb, pl.StandardCalculation, TargetPriceMod, standardPKVersion);
                     } 

@@ -91,7 +91,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
         private void GenerateRuleLookupRange(StringBuilder sb, RuleLookup rl, RuleDefinition rd, Version oStandardPKVersion)
         {
             SimpleRule sr = rd.ConditionInformation;
-            if (rl.StandardCalculation != StandardCalculations.None)
+            if (rl.StandardCalculation != StandardCalculations.NotSet)
                 GenerateCustomCalculationStandardValue(sb, rl.StandardCalculation, rd);
             else if (rl.CustomCalculationID != 0)
             {
