@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Reflection;
 using System.Threading;
 using System.Threading.Tasks;
 using System.Windows.Forms;
@@ -263,6 +264,7 @@ namespace WeltaRiaEditor
             {
                 if (AppObject.AppIcon != null)
                     Icon = AppObject.AppIcon;
+                AddCustomMenuOptions();
                 BrandList brands = new BrandList();
                 Brand defaultBrand = BrandsHelper.GetDefaultBrand(m_oConfig.ParadigmPlusDBName);
                 defaultBrand.SqlConnectionString = m_oConfig.ParadigmPlusConnectionString;
@@ -278,6 +280,23 @@ namespace WeltaRiaEditor
             {
                 MessageBox.Show(this, ex.Message, Strings.ApplicationName);
             }
+        }
+
+        /// <summary>
+        /// The custom logic's menu options (189's LorvoTra: its discount screens) on the Tools menu:
+        /// the assembly and class the configuration names, loaded as 239's NFRCHelper loads them.
+        /// </summary>
+        private void AddCustomMenuOptions()
+        {
+            if (string.IsNullOrEmpty(AppObject.Config.PKToolsCustomLogicAssembly) || string.IsNullOrEmpty(AppObject.Config.PKToolsCustomLogicClass))
+                return;
+            var customLogic = (PKToolsCustomLogic)Assembly.Load(AppObject.Config.PKToolsCustomLogicAssembly).CreateInstance(AppObject.Config.PKToolsCustomLogicClass);
+            if (customLogic == null)
+                return;
+            customLogic.Initialize(AppObject.Config);
+            customLogic.AfterInitialization();
+            foreach (CustomPKToolMenuOption option in customLogic.GetPKToolCustomMenuOptions(new GetCustomPKToolMenuOptionsParameters { AppObject = AppObject }))
+                mnuTools.DropDownItems.Add(option.Name, null, new EventHandler(option.ClickEvent));
         }
 
         /// <summary>The chosen brand becomes the editor's, and its window sets and windows are listed.</summary>

@@ -17,9 +17,10 @@ namespace WeltaRiaEditor.Program.Tests
     {
         private static readonly FieldInfo EditorField = typeof(FormMain).GetField("m_oEditorAppObject", BindingFlags.NonPublic | BindingFlags.Instance);
 
-        private static FormMain Open(EditorMemory.MemoryDataAccess dataAccess)
+        private static FormMain Open(EditorMemory.MemoryDataAccess dataAccess, Action<EditorAppObject> setup = null)
         {
             EditorAppObject editor = EditorMemory.Editor(dataAccess);
+            setup?.Invoke(editor);
             // The names a configuration gives the clients when it names none.
             PKToolsConfig config = editor.Config;
             typeof(PKToolsConfig).GetField("m_sClientOverrideNamePlural", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(config, "Clients");
@@ -96,6 +97,20 @@ namespace WeltaRiaEditor.Program.Tests
             MessageBoxCloser.Answer(() => delete.PerformClick(), f => DialogResult.Yes);
             Assert.Equal(7, dataAccess.Calls.Single(c => c.MethodName == "DeleteWindowSet").Args[0]);
             Assert.Contains(dataAccess.Calls, c => c.MethodName == "GetAllWindowSets");
+            Close(form);
+        }
+
+        [Fact]
+        public void TheConfiguredCustomLogicsMenuOptionsAreOnTheToolsMenu()
+        {
+            FormMain form = Open(new EditorMemory.MemoryDataAccess(), editor =>
+            {
+                typeof(PKToolsConfig).GetProperty("PKToolsCustomLogicAssembly").SetValue(editor.Config, "LorvoTra");
+                typeof(PKToolsConfig).GetProperty("PKToolsCustomLogicClass").SetValue(editor.Config, "LorvoTra.LorvoTra");
+                typeof(EditorAppObject).GetProperty("User").SetValue(editor, new clsUser { SecurityXML = "<ZALDETIASecurity><CNR_AccessToDiscountWindow value=\"1\" /></ZALDETIASecurity>" });
+            });
+            ToolStripMenuItem tools = Items(form.MainMenuStrip.Items).First(i => i.Name == "mnuTools");
+            Assert.Equal("Edit Discounts...", tools.DropDownItems[tools.DropDownItems.Count - 1].Text);
             Close(form);
         }
 
