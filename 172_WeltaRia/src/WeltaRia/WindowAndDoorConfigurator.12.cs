@@ -255,7 +255,7 @@ namespace WeltaRia
 
                         // All WSIDs go in one call, and the mappings are matched to windowsets
                         // below.
-                        var listMappings = ((IAppDataAccess)wGroup.DataAccess).GetTransformationMappings(listWSIDs);
+                        var listMappings = wGroup.DataAccess.GetTransformationMappings(listWSIDs);
                         var oAVSALib = (AVSALibrary)((IDataAccess)oDA).GetLibrary();
                         var oArguements = new CalculateTransformationMappingArguments();
                         var windowsetMappings = new Dictionary<AWindowset, TransformationMapping>();
