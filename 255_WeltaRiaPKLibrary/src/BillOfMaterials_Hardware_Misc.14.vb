@@ -75,7 +75,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
 
         ' Collects the frame-level hardware. It is attached to the frame only at the end, and only
         ' when it holds parts.
-        Dim oHardwareSummaryAssembly As New CommonLibrary.MultilevelBom("Frame Hardware", 1)
+        Dim oHardwareSummaryAssembly As New CommonLibrary.MultilevelBom("Frame Hardware")
 
         Dim sOperatorType As String = GetQuestionCurrentBackEndValue(SourceWindow, "Unit", "Hinging")
 
@@ -1220,7 +1220,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                     ' visual indicator. Two windows sharing a mull post therefore each get their
                     ' own hardware group. It is attached only when the child is a Mull Post and at
                     ' least one part was moved into it.
-                    Dim oHardwareMullPost As New CommonLibrary.MultilevelBom(oMLBMull.Name & " Hardware " & SourceWindow.VisualIndicator, 1)
+                    Dim oHardwareMullPost As New CommonLibrary.MultilevelBom(oMLBMull.Name & " Hardware " & SourceWindow.VisualIndicator)
 
                     If oMLBMull.Name.Contains("Mull Post") Then
 
@@ -1749,7 +1749,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                     ' and also gathers Hardware-class parts already on the sash.
                     If sUnitType = "Complete Unit" Or sUnitType = "Sash Only" Then
 
-                        Dim oHardwareAssembly As New CommonLibrary.MultilevelBom("Sash Hardware", 1)
+                        Dim oHardwareAssembly As New CommonLibrary.MultilevelBom("Sash Hardware")
 
                         For Each oBOMPart In oMLBHardware.Parts
                             Dim sPartClass As String = ""

@@ -73,7 +73,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                 ' window. They are never added when the Sub Unit Type answer contains "w/o
                 ' Balances".
                 If (blanceKitValue = "Yes" Or bIsPocket) And Not sSubSource.Contains("w/o Balances") Then
-                    Dim newBOM As MultilevelBom = New MultilevelBom("Balance", 1)
+                    Dim newBOM As MultilevelBom = New MultilevelBom("Balance")
                     newBOM.Description = "Balance"
                     oBOMGroup.Add(newBOM)
                     Dim sName As String = ""
@@ -288,7 +288,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                     ' The temporary part exists only to get a cut length from
                                     ' the same geometry rules used for other parts. balanceBOM
                                     ' is not added to any BOM here.
-                                    Dim balanceBOM As New MultilevelBom("Temp Asssembly", 1)
+                                    Dim balanceBOM As New MultilevelBom("Temp Asssembly")
                                     CreatePartGeoBOM_GetCompSettings(0, 0, 0, 0, dFSMW, LOOP_threshold, addtLengthIfDropGRNorm, LOOP_threshold, "", "", "", "", "", "", "", "", "", "", "", "", "", "", cSettings)
 
                                     If CreatePartGeoBOM_CreatePart("Temp", "Temp", "Temp", "Temp", 0, cSettings, oGlass, balanceBOM, oSegs, oSeg, oInstr) Then

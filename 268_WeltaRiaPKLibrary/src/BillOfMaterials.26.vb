@@ -27,12 +27,12 @@ Partial Public Class BillOfMaterials
                     With UnitAssembly
 
                         ' Create an assembly to hold all of the parts and instructions
-                        Dim SpecialOrderHardware As New MultilevelBom("Loose Component Parts", 1)
+                        Dim SpecialOrderHardware As New MultilevelBom("Loose Component Parts")
                         SpecialOrderHardware.Description = "Component Parts"
                         .Add(SpecialOrderHardware)
 
                         ' Create an assembly to hold all of the instructions and assemblies
-                        Dim CommonInstructions As New MultilevelBom("Common Instructions", 1)
+                        Dim CommonInstructions As New MultilevelBom("Common Instructions")
                         CommonInstructions.Description = "Common Instructions"
                         AddNewAssembyInstruction(CommonInstructions, "Assembly Description", "Common Instructions")
                         AddNewAssembyInstruction(CommonInstructions, "Production Line", "Loose Components Parts")

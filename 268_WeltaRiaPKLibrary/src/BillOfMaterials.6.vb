@@ -13,57 +13,57 @@ Partial Public Class BillOfMaterials
     ''' </summary>
     Private Sub CreateStormWindowCombinationAssemblies(ByVal oWindow As WeltaRia.AWindow, ByVal oCombinationAssembly As MultilevelBom)
         Dim blnTripleSlider As Boolean = CSSharedFunctions.CC_IsTripleSlider(oWindow)
-        Dim oCombinFrame As MultilevelBom = New MultilevelBom("Combination Frame", 1)
+        Dim oCombinFrame As MultilevelBom = New MultilevelBom("Combination Frame")
         oCombinationAssembly.Add(oCombinFrame)
         ' Only this layout tags its glass assemblies with an Assembly Description instruction, and
         ' it names its screen "Combination Screen" rather than "Screen".
         If blnTripleSlider = False Then
-            Dim oCombinActiveInsert As MultilevelBom = New MultilevelBom("Active Insert", 1)
+            Dim oCombinActiveInsert As MultilevelBom = New MultilevelBom("Active Insert")
             oCombinationAssembly.Add(oCombinActiveInsert)
-            Dim oCombinActiveGlass As MultilevelBom = New MultilevelBom("Glass", 1)
+            Dim oCombinActiveGlass As MultilevelBom = New MultilevelBom("Glass")
             oCombinActiveInsert.Add(oCombinActiveGlass)
             AddNewAssembyInstruction(oCombinActiveGlass, "Assembly Description", "Combination Glass Active")
             Dim oCombinActiveGlassPart As MultilevelBomPart = New MultilevelBomPart("Glass")
             oCombinActiveGlassPart.Description = "Special Order Glass Active Insert"
             oCombinActiveGlass.Parts.Add(oCombinActiveGlassPart)
             'Screen will be based on BOEMs in Screen component of VSA
-            Dim oCombinScreen As MultilevelBom = New MultilevelBom("Combination Screen", 1)
+            Dim oCombinScreen As MultilevelBom = New MultilevelBom("Combination Screen")
             oCombinationAssembly.Add(oCombinScreen)
 
-            Dim oCombinStationaryInsert As MultilevelBom = New MultilevelBom("Stationary Insert", 1)
+            Dim oCombinStationaryInsert As MultilevelBom = New MultilevelBom("Stationary Insert")
             oCombinationAssembly.Add(oCombinStationaryInsert)
-            Dim oCombinStationaryGlass As MultilevelBom = New MultilevelBom("Glass", 1)
+            Dim oCombinStationaryGlass As MultilevelBom = New MultilevelBom("Glass")
             oCombinStationaryInsert.Add(oCombinStationaryGlass)
             AddNewAssembyInstruction(oCombinStationaryGlass, "Assembly Description", "Combination Glass Stationary")
             Dim oCombinStationaryGlassPart As MultilevelBomPart = New MultilevelBomPart("Glass")
             oCombinStationaryGlassPart.Description = "Special Order Glass Stationary Insert"
             oCombinStationaryGlass.Parts.Add(oCombinStationaryGlassPart)
         Else
-            Dim oCombinLeftActiveInsert As MultilevelBom = New MultilevelBom("Active Insert", 1)
+            Dim oCombinLeftActiveInsert As MultilevelBom = New MultilevelBom("Active Insert")
             oCombinationAssembly.Add(oCombinLeftActiveInsert)
-            Dim oCombinLeftActiveInsertGlass As MultilevelBom = New MultilevelBom("Glass", 1)
+            Dim oCombinLeftActiveInsertGlass As MultilevelBom = New MultilevelBom("Glass")
             oCombinLeftActiveInsert.Add(oCombinLeftActiveInsertGlass)
             Dim oCombinLeftActiveGlassPart As MultilevelBomPart = New MultilevelBomPart("Glass")
             oCombinLeftActiveGlassPart.Description = "Special Order Glass Left Active Insert"
             oCombinLeftActiveInsertGlass.Parts.Add(oCombinLeftActiveGlassPart)
-            Dim oCombinScreen As MultilevelBom = New MultilevelBom("Screen", 1)
+            Dim oCombinScreen As MultilevelBom = New MultilevelBom("Screen")
             oCombinationAssembly.Add(oCombinScreen)
 
-            Dim oCombinStationaryInsert As MultilevelBom = New MultilevelBom("Stationary Insert", 1)
+            Dim oCombinStationaryInsert As MultilevelBom = New MultilevelBom("Stationary Insert")
             oCombinationAssembly.Add(oCombinStationaryInsert)
-            Dim oCombinStationaryInsertGlass As MultilevelBom = New MultilevelBom("Glass", 1)
+            Dim oCombinStationaryInsertGlass As MultilevelBom = New MultilevelBom("Glass")
             oCombinStationaryInsert.Add(oCombinStationaryInsertGlass)
             Dim oCombinStationaryGlassPart As MultilevelBomPart = New MultilevelBomPart("Glass")
             oCombinStationaryGlassPart.Description = "Special Order Glass Stationary Insert"
             oCombinStationaryInsertGlass.Parts.Add(oCombinStationaryGlassPart)
-            Dim oCobinRightActiveInsert As MultilevelBom = New MultilevelBom("Active Insert", 1)
+            Dim oCobinRightActiveInsert As MultilevelBom = New MultilevelBom("Active Insert")
             oCombinationAssembly.Add(oCobinRightActiveInsert)
-            Dim oCobinRightActiveInsertGlass As MultilevelBom = New MultilevelBom("Glass", 1)
+            Dim oCobinRightActiveInsertGlass As MultilevelBom = New MultilevelBom("Glass")
             oCobinRightActiveInsert.Add(oCobinRightActiveInsertGlass)
             Dim oCobinRightActiveInsertGlassPart As MultilevelBomPart = New MultilevelBomPart("Glass")
             oCobinRightActiveInsertGlassPart.Description = "Special Order Glass Right Active Insert"
             oCobinRightActiveInsertGlass.Parts.Add(oCobinRightActiveInsertGlassPart)
-            Dim oCombinRightScreen As MultilevelBom = New MultilevelBom("Screen", 1)
+            Dim oCombinRightScreen As MultilevelBom = New MultilevelBom("Screen")
             oCombinationAssembly.Add(oCombinRightScreen)
 
         End If
@@ -253,7 +253,7 @@ Partial Public Class BillOfMaterials
                                     End If
 
                                     'Create new assembly for PDL for Track Pocket and add PartNum and PartClass
-                                    oPDLAssembly = New MultilevelBom(strGlassLocation & " Special PDL Bars", 1)
+                                    oPDLAssembly = New MultilevelBom(strGlassLocation & " Special PDL Bars")
 
                                     AddNewAssembyInstruction(oPDLAssembly, "Assembly Description", strGlassLocation & " Special PDL Bars")
                                     AddNewAssembyInstruction(oPDLAssembly, "Panel Label", strPanelLabel)

@@ -15,8 +15,8 @@ namespace TormeVex
             Value = 1;
         }
 
-        /// <summary>An assembly of that name, used that many times by its parent.</summary>
-        public MultilevelBom(string Name, double Value) : this()
+        /// <summary>An assembly of that name, used that many times by its parent (once unless told).</summary>
+        public MultilevelBom(string Name, double Value = 1) : this()
         {
             this.Name = Name;
             this.Value = Value;
