@@ -16,18 +16,18 @@ Partial Public Class WindowDrawing
                 For Each oPrime As Object In oLayer.oPrimes
                     If TypeOf oPrime Is ZALDETIA.Controls.RenderControl.Primes.DrawRegion Then
                         For Each oItem As ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionItem In oPrime.RegionItems
-                            If TypeOf oItem.Item Is ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionLine Then
-                                If oItem.Item.X1 < BayMinX Then
-                                    BayMinX = oItem.Item.X1
+                            If TypeOf oItem.oItem Is ZALDETIA.Controls.RenderControl.Primes.DrawRegion.RegionLine Then
+                                If oItem.oItem.X1 < BayMinX Then
+                                    BayMinX = oItem.oItem.X1
                                 End If
-                                If oItem.Item.X2 < BayMinX Then
-                                    BayMinX = oItem.Item.X2
+                                If oItem.oItem.X2 < BayMinX Then
+                                    BayMinX = oItem.oItem.X2
                                 End If
-                                If oItem.Item.X1 > BayMaxX Then
-                                    BayMaxX = oItem.Item.X1
+                                If oItem.oItem.X1 > BayMaxX Then
+                                    BayMaxX = oItem.oItem.X1
                                 End If
-                                If oItem.Item.X2 > BayMaxX Then
-                                    BayMaxX = oItem.Item.X2
+                                If oItem.oItem.X2 > BayMaxX Then
+                                    BayMaxX = oItem.oItem.X2
                                 End If
                             End If
                         Next

@@ -757,7 +757,7 @@ Partial Public Class WindowDrawing
 
         If Not oDrawRegion Is Nothing Then
             For Each oRegionItem As DrawRegion.RegionItem In oDrawRegion.RegionItems
-                Select Case oRegionItem.Type
+                Select Case oRegionItem.eType
                     Case DrawRegion.RegionType.Line
                         alRegionLines.Add(oRegionItem.Item)
                     Case Else

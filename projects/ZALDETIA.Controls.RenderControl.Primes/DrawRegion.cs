@@ -43,6 +43,11 @@ namespace ZALDETIA.Controls.RenderControl.Primes
                 this.Type = Type;
                 this.Item = Item;
             }
+
+            /// <summary>Item and Type under the names 264's window drawing reads.</summary>
+            public object oItem { get { return Item; } set { Item = value; } }
+
+            public RegionType eType { get { return Type; } set { Type = value; } }
         }
 
         [Serializable]
