@@ -1,17 +1,20 @@
 using System;
 using System.Collections.Generic;
+using System.IO;
+using System.Linq;
 using System.Reflection;
+using WeltaRia;
 using Xunit;
 
 namespace WeltaRiaEditor.PKScriptGenerator.Tests
 {
-    /// <summary>A price book's rule written by the orchestrator into the PK library's pricing entry.</summary>
+    /// <summary>A price book's rule written by the orchestrator into the PK library's pricing entry, compiled and priced through the class factory.</summary>
     public class PricingRuleTests
     {
         [Fact]
-        public void APriceRuleWithoutAStandardVariableIsWrittenFromItsAdderWhereItsConditionHolds()
+        public void APriceRuleWithoutAStandardVariableIsWrittenFromItsAdderAndPricesAUnitWhereItsConditionHolds()
         {
-            var labor = new PriceMod { ID = 1, Name = "Labor", Type = PriceModTypes.Unit, MaxValue = 1000 };
+            var labor = new PriceMod { ID = 1, Name = "Labor", Type = PriceModTypes.Unit, MaxValue = 1000, Temporary = false };
             var rule = (RuleDefinition)typeof(ScriptGeneratorTests).GetMethod("HideColonialWhereWhite", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
             rule.RuleType = SimpleRuleTypes.Pricing;
             rule.ActionInformation = new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = labor, Action = SRActions.Set, Adder = 25 };
@@ -29,6 +32,25 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.Contains("tmpCondition = winProps.iPType = ProductTypes.DirectSet AndAlso winProps.QV2_Options_ColorAnswer = \"White\"", script);
             Assert.Contains("fVal = 0.0F", script);
             Assert.Contains("fVal = fVal + 25", script);
+
+            // The pricing entry (PK library 135) in a client folder's library folder, where the class factory looks for PK<ID>.dll.
+            string client = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
+            Directory.CreateDirectory(Path.Combine(client, "library"));
+            File.Copy(ScriptGeneratorTests.CompiledLibrary(script, "WeltaRia.PKLibrary", "PK135"), Path.Combine(client, "library", "PK135.dll"));
+            var factory = new TelvoTia();
+            factory.Initialize(false, null, client, "Company", client, null, (int)CompiledPKDLLTypes.VBNET, null, null, -1, false, false, string.Empty, false, false, PKCacheLogLevels.None, false);
+            var pricing = (WeltaRia.PKLibrary.NonCS_Pricing)factory.GetObject("pklibrary", "135", "Pricing", 0);
+            Assert.Equal("25", Priced(pricing, "White"));
+            Assert.Null(Priced(pricing, "Bronze"));
+        }
+
+        /// <summary>The Labor modifier the pricing gives a common holding one unit of that color, in price book 1; null when it gives none.</summary>
+        private static string Priced(WeltaRia.PKLibrary.NonCS_Pricing pricing, string color)
+        {
+            var common = new VSACommon { LibraryObject = new VSALibrary { Quote = new TormeVex.Quotation.clsQuotation { PriceBook = 1 } } };
+            common.Windows.Add((AWindow)typeof(ScriptGeneratorTests).GetMethod("Unit", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { color }));
+            pricing.Pricing(common);
+            return common.PricingModifiers.Cast<TormeVex.NameValue.clsNameValueVisible>().Where(m => m.Name == "Labor").Select(m => m.Value).SingleOrDefault();
         }
     }
 }

@@ -13,9 +13,13 @@ Public MustInherit Class NonCS_Pricing
 
     ''' <summary>One price modifier of a unit, mull, window set or the order: its name, limits and amount.</summary>
     Public Class ScriptPriceMod
-        Public Sub New(ByVal Name As String, ByVal Hidden As Boolean, ByVal ID As Integer, ByVal MinValue As Single, ByVal MaxValue As Single, ByVal DefaultValue As Single, ByVal Description As String, ByVal Category As ScriptPriceModCategory, ByVal Note As String)
+        ''' <summary>The form the generator writes for a standard PK before 1035 with no default quantity: no default (-1), description, category or note.</summary>
+        Public Sub New(ByVal Name As String, ByVal Temporary As Boolean, ByVal ID As Integer, ByVal MinValue As Single, ByVal MaxValue As Single)
+            Me.New(Name, Temporary, ID, MinValue, MaxValue, -1.0F, "", ScriptPriceModCategory.None, "")
+        End Sub
+        Public Sub New(ByVal Name As String, ByVal Temporary As Boolean, ByVal ID As Integer, ByVal MinValue As Single, ByVal MaxValue As Single, ByVal DefaultValue As Single, ByVal Description As String, ByVal Category As ScriptPriceModCategory, ByVal Note As String)
             Me.Name = Name
-            Me.Hidden = Hidden
+            Me.Temporary = Temporary
             Me.ID = ID
             Me.MinValue = MinValue
             Me.MaxValue = MaxValue
@@ -25,7 +29,6 @@ Public MustInherit Class NonCS_Pricing
             Me.Note = Note
         End Sub
         Public Property Name As String
-        Public Property Hidden As Boolean
         Public Property ID As Integer
         Public Property MinValue As Single
         Public Property MaxValue As Single
@@ -55,6 +58,29 @@ Public MustInherit Class NonCS_Pricing
         ''' <summary>The modifier of that name; Nothing when there is none.</summary>
         Public Function FindByName(ByVal Name As String) As ScriptPriceMod
             Return Find(Function(pm) pm.Name = Name)
+        End Function
+    End Class
+
+    ''' <summary>The price modifier containers of the units, mulls or window sets (or a window set's units) a rule reads a modifier of.</summary>
+    Public Class PriceModContainerList
+        Inherits List(Of PriceModContainer)
+
+        ''' <summary>The amounts of the modifier of that name in the containers, added up; 0 when none has it.</summary>
+        Public Function GetPriceModValue(ByVal Name As String) As Single
+            Dim fTotal As Single = 0
+            For Each oContainer As PriceModContainer In Me
+                fTotal += oContainer.GetPriceModValue(Name)
+            Next
+            Return fTotal
+        End Function
+
+        ''' <summary>The amounts of the modifier of that name on the containers' sub-units of that kind, added up.</summary>
+        Public Function GetPriceModValue(ByVal Name As String, ByVal SubUnitType As SubUnitTypes) As Single
+            Dim fTotal As Single = 0
+            For Each oContainer As PriceModContainer In Me
+                fTotal += oContainer.GetPriceModValue(Name, SubUnitType)
+            Next
+            Return fTotal
         End Function
     End Class
 
@@ -187,9 +213,9 @@ Public MustInherit Class NonCS_Pricing
 
     Protected m_Common As AVSACommon
     Protected m_iPriceBookID As Integer
-    Protected m_lUnitPriceMods As New List(Of PriceModContainer)
-    Protected m_lMullPriceMods As New List(Of PriceModContainer)
-    Protected m_lWindowsetPriceMods As New List(Of PriceModContainer)
+    Protected m_lUnitPriceMods As New PriceModContainerList
+    Protected m_lMullPriceMods As New PriceModContainerList
+    Protected m_lWindowsetPriceMods As New PriceModContainerList
     Protected m_CommonPriceMods As New PriceModContainer
 
     ''' <summary>What the rules set, in the order they ran.</summary>
@@ -248,7 +274,7 @@ Public MustInherit Class NonCS_Pricing
     ''' <summary>
     ''' The price modifiers of every container, added up by name in the order first met, as the
     ''' common's pricing modifiers (the configurator's dealer price is their sum): a temporary
-    ''' modifier or one no rule set is left out; a hidden one is not visible.
+    ''' modifier (the second value the generator writes for it) or one no rule set is left out.
     ''' </summary>
     Protected Overridable Sub CopyPriceModsToCommon()
         Dim lContainers As New List(Of PriceModContainer)
@@ -267,7 +293,7 @@ Public MustInherit Class NonCS_Pricing
                 If oMod Is Nothing OrElse oMod.Temporary OrElse Not oMod.IsSet Then Continue For
                 Dim oTotal As ScriptPriceMod = lTotals.Find(Function(t) t.Name = oMod.Name)
                 If oTotal Is Nothing Then
-                    oTotal = New ScriptPriceMod(oMod.Name, oMod.Hidden, oMod.ID, Single.MinValue, Single.MaxValue, 0, oMod.Description, oMod.Category, oMod.Note)
+                    oTotal = New ScriptPriceMod(oMod.Name, False, oMod.ID, Single.MinValue, Single.MaxValue, 0, oMod.Description, oMod.Category, oMod.Note)
                     lTotals.Add(oTotal)
                 End If
                 oTotal.Value += oMod.Value
@@ -275,7 +301,7 @@ Public MustInherit Class NonCS_Pricing
         Next
         m_Common.PricingModifiers.Clear()
         For Each oTotal As ScriptPriceMod In lTotals
-            m_Common.PricingModifiers.Add(New NameValue.clsNameValueVisible(oTotal.Name, oTotal.Value.ToString(Globalization.CultureInfo.InvariantCulture), Not oTotal.Hidden))
+            m_Common.PricingModifiers.Add(New NameValue.clsNameValueVisible(oTotal.Name, oTotal.Value.ToString(Globalization.CultureInfo.InvariantCulture), True))
         Next
     End Sub
 
