@@ -174,7 +174,7 @@ namespace WeltaRia.Data
                 string fullName = "";
                 using (var command = DBFactory.GetCommand(m_ProviderType, cmd, pplusConn))
                 {
-                    command.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@WindowSetID", WindowSetID.ToString()));
+                    command.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@WindowsetID", WindowSetID.ToString()));
 
                     command.CommandType = CommandType.Text;
                     using (var reader = command.ExecuteReader())
