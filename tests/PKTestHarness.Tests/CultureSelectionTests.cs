@@ -1,0 +1,40 @@
+using System;
+using System.Globalization;
+using System.IO;
+using System.Reflection;
+using System.Windows.Forms;
+using TormeVex.Security;
+using WeltaRia;
+using WeltaRia.PKTestHarness;
+using Xunit;
+
+namespace PKTestHarness.Tests
+{
+    public class CultureSelectionTests
+    {
+        [Fact]
+        public void WithCultureSelectionTheStartOpensTheSelectorAndACancelLeavesTheCultureToTheStart()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "pktools-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            try
+            {
+                new Encryption().Encrypt("<pktools><config DisplayCultureSelection=\"true\" CultureSelectionOption=\"fr-CA\" DefaultCultureSelectionOption=\"fr-CA\" /></pktools>",
+                    Path.Combine(folder, "pktools.config.enc"));
+                PKToolsConfig config = new PKToolsConfig(PKToolsConfig.PKTools.PKTestHarness, folder);
+                config.LoadConfiguration();
+                MethodInfo selectCulture = typeof(PKTestHarnessMain).GetMethod("SelectCulture", BindingFlags.NonPublic | BindingFlags.Static);
+
+                CultureInfo chosen = null;
+                // The selector cancels itself when it has fewer than two cultures to offer (Mono lists no installed ones).
+                MessageBoxCloser.Answer(() => chosen = (CultureInfo)selectCulture.Invoke(null, new object[] { config }), dialog => DialogResult.Cancel);
+
+                Assert.Null(chosen);
+            }
+            finally
+            {
+                Directory.Delete(folder, true);
+            }
+        }
+    }
+}
