@@ -39,12 +39,14 @@ namespace WeltaRia.TouchQuote
         public DialogResult Result { get; private set; }
         public ManualResetEvent ResetEvent { get; set; } = new ManualResetEvent(false);
         public double? ExpandToHeightWidthRatio { get { return null; } }
+        private readonly MessageBoxButtons m_eButtons;
 
         /// <summary>With a countdown, the box answers AutoCloseResult itself after that many seconds.</summary>
         public ucTouchQuoteMessageBox(string message, MessageBoxButtons buttons, ResourceDictionary styles, int? autoCloseCountdown, DialogResult? autoCloseResult)
         {
             if (styles != null)
                 Resources.MergedDictionaries.Add(styles);
+            m_eButtons = buttons;
             StackPanel spButtons = new StackPanel { Orientation = Orientation.Horizontal, HorizontalAlignment = HorizontalAlignment.Right };
             foreach (DialogResult answer in Answers(buttons))
             {
@@ -69,6 +71,8 @@ namespace WeltaRia.TouchQuote
         /// <summary>A touch outside the box cancels it where it offers Cancel.</summary>
         public void HandleClickOutsideBounds()
         {
+            if (Array.IndexOf(Answers(m_eButtons), DialogResult.Cancel) >= 0)
+                Answer(DialogResult.Cancel);
         }
 
         private void Answer(DialogResult result)
