@@ -13,17 +13,26 @@ namespace WeltaRia
         {
         }
 
-        /// <summary>Writes the glass into its window's serialization: its number, place, size and bars.</summary>
+        /// <summary>Writes the glass into its window's serialization: its number, place, size, shape, facing and bars, each a child whose Value the line item options read.</summary>
         public void GetSerialization(PKSerializationParams SerParams, XmlWriter writer)
         {
             writer.WriteStartElement("glass");
-            writer.WriteAttributeString("Number", GlassNumber.ToString());
-            writer.WriteAttributeString("StartX", SerParams.FloatToString(StartX));
-            writer.WriteAttributeString("StartY", SerParams.FloatToString(StartY));
-            writer.WriteAttributeString("Width", SerParams.FloatToString(Width));
-            writer.WriteAttributeString("Height", SerParams.FloatToString(Height));
+            WriteValue(writer, "glassnumber", GlassNumber.ToString());
+            WriteValue(writer, "startx", SerParams.FloatToString(StartX));
+            WriteValue(writer, "starty", SerParams.FloatToString(StartY));
+            WriteValue(writer, "width", SerParams.FloatToString(Width));
+            WriteValue(writer, "height", SerParams.FloatToString(Height));
+            WriteValue(writer, "shape", GlassShape.ToString());
+            WriteValue(writer, "facing", GlassFacing.ToString());
             foreach (GrilleBar bar in GrilleBars)
                 bar.GetSerialization(SerParams.ForHashCode, writer);
+            writer.WriteEndElement();
+        }
+
+        internal static void WriteValue(XmlWriter writer, string name, string value)
+        {
+            writer.WriteStartElement(name);
+            writer.WriteAttributeString("Value", value);
             writer.WriteEndElement();
         }
     }

@@ -5,15 +5,15 @@ namespace WeltaRia
 {
     public partial class GrilleBar
     {
-        /// <summary>Writes the bar's type and drawn ends into a window's serialization.</summary>
+        /// <summary>Writes the bar's type and drawn ends into a window's serialization, each a child whose Value the line item options read.</summary>
         public void GetSerialization(bool ForHashCode, XmlWriter writer)
         {
             writer.WriteStartElement("grillebar");
-            writer.WriteAttributeString("Type", ((int)GrilleBarType).ToString());
-            writer.WriteAttributeString("StartX", DrawStartX.ToString("R", CultureInfo.InvariantCulture));
-            writer.WriteAttributeString("StartY", DrawStartY.ToString("R", CultureInfo.InvariantCulture));
-            writer.WriteAttributeString("EndX", DrawEndX.ToString("R", CultureInfo.InvariantCulture));
-            writer.WriteAttributeString("EndY", DrawEndY.ToString("R", CultureInfo.InvariantCulture));
+            Glass.WriteValue(writer, "grillebartype", ((int)GrilleBarType).ToString());
+            Glass.WriteValue(writer, "drawstartx", DrawStartX.ToString("R", CultureInfo.InvariantCulture));
+            Glass.WriteValue(writer, "drawstarty", DrawStartY.ToString("R", CultureInfo.InvariantCulture));
+            Glass.WriteValue(writer, "drawendx", DrawEndX.ToString("R", CultureInfo.InvariantCulture));
+            Glass.WriteValue(writer, "drawendy", DrawEndY.ToString("R", CultureInfo.InvariantCulture));
             writer.WriteEndElement();
         }
     }

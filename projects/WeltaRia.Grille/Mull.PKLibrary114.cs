@@ -6,19 +6,24 @@ namespace WeltaRia
     {
         /// <summary>
         /// Reads back the extensible questions GetQuestionSerialization wrote: each question of that
-        /// ID takes the answer of that backend name; a question or answer the mull lacks is passed over.
+        /// backend name takes the answer of that ID, or the text value; a question or answer the mull lacks is passed over.
         /// </summary>
         public void LoadQuestionSerialization(XmlNode node)
         {
             if (Questions == null)
                 return;
-            foreach (XmlNode questionNode in node.SelectNodes("xmullquestion"))
+            foreach (XmlNode questionNode in node.SelectNodes("questions/question"))
             {
-                string id = questionNode.Attributes["ID"] == null ? null : questionNode.Attributes["ID"].Value;
-                string value = questionNode.Attributes["Value"] == null ? null : questionNode.Attributes["Value"].Value;
-                ExtensibleMullQuestion question = Questions.Find(q => q.IntQuestionID.ToString() == id);
-                if (question != null && !string.IsNullOrEmpty(value) && question.Answers[value] != null)
-                    question.CurrentAnswer = question.Answers[value];
+                XmlNode backendName = questionNode.SelectSingleNode("backendname");
+                ExtensibleMullQuestion question = backendName == null ? null : Questions[backendName.Attributes[0].Value];
+                if (question == null)
+                    continue;
+                XmlNode answerNode = questionNode.SelectSingleNode("currentanswer");
+                XmlNode stringNode = questionNode.SelectSingleNode("currentstringvalue");
+                if (answerNode != null && question.Answers.AnswerWithID(int.Parse(answerNode.Attributes[0].Value)) != null)
+                    question.CurrentAnswer = question.Answers.AnswerWithID(int.Parse(answerNode.Attributes[0].Value));
+                else if (stringNode != null)
+                    question.CurrentStringValue = stringNode.Attributes[0].Value;
             }
         }
     }
