@@ -63,17 +63,6 @@ namespace WeltaRia.BusinessLogic.Tests
             return data;
         }
 
-        /// <summary>A PK library whose transform logic picks a step set for the window, as a PK's GetStepsForWindow does.</summary>
-        public class StepPickingLibrary : VSALibrary
-        {
-            public int StepSetID { get; set; }
-
-            public void GetStepsForWindow(GetStepsForConfigurationParams parameters, GetStepsForConfigurationResults results, AWindow window)
-            {
-                results.StepSetID = StepSetID;
-            }
-        }
-
         private static WindowGroup GroupOfOneWindow(IDataAccess dataAccess, AVSALibrary library, int wsid)
         {
             var group = new WindowGroup { DataAccess = dataAccess };
@@ -83,17 +72,25 @@ namespace WeltaRia.BusinessLogic.Tests
             return group;
         }
 
-        /// <summary>The step set the window's PK picks is loaded from the brand; a library without the hook keeps the current steps.</summary>
+        /// <summary>
+        /// The step set the brand's PK 210 transform logic picks for the group's configurator (5 for the
+        /// 5 series part configurator) is loaded from the brand; a brand without PK 210 keeps the current steps.
+        /// </summary>
         [Fact]
         public void StepsComeFromThePKsChoice()
         {
+            Execute("INSERT INTO StepSets VALUES (5, '5 series parts')");
             using (var data = Open())
             {
                 var current = new AvailableStepSetInformation { ID = 2 };
-                var steps = BusinessLogicDEC.GetStepsForConfiguration(GroupOfOneWindow(data, new StepPickingLibrary { StepSetID = 6 }, 7), current, null);
-                Assert.Equal(new object[] { 6, "Model construction" }, new object[] { steps.ID, steps.DisplayName });
+                var group = GroupOfOneWindow(data, WindowsetModelHooksTests.Library(WindowsetModelHooksTests.BuildOutput), 7);
+                group.WebContext = WebConfiguratorContext.e5SeriesPartConfigurator;
+                ((AWindowset)group.WindowSets[0]).ParentWindowGroup = group;
+                var steps = BusinessLogicDEC.GetStepsForConfiguration(group, current, null);
+                Assert.Equal(new object[] { 5, "5 series parts" }, new object[] { steps.ID, steps.DisplayName });
 
-                Assert.Same(current, BusinessLogicDEC.GetStepsForConfiguration(GroupOfOneWindow(data, new VSALibrary(), 7), current, null));
+                Directory.CreateDirectory(Path.Combine(_dir, "library"));
+                Assert.Same(current, BusinessLogicDEC.GetStepsForConfiguration(GroupOfOneWindow(data, WindowsetModelHooksTests.Library(_dir), 7), current, null));
             }
         }
 

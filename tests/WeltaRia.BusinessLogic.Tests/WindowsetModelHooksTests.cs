@@ -16,7 +16,7 @@ namespace WeltaRia.BusinessLogic.Tests
     /// </summary>
     public class WindowsetModelHooksTests
     {
-        private static readonly string BuildOutput = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin"));
+        internal static readonly string BuildOutput = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin"));
 
         /// <summary>A brand's data access whose PK library classes the class factory makes from a client folder.</summary>
         private class BrandLibraries : RealProxy
@@ -47,7 +47,7 @@ namespace WeltaRia.BusinessLogic.Tests
             }
         }
 
-        private static VSALibrary Library(string clientFolder)
+        internal static VSALibrary Library(string clientFolder)
         {
             return new VSALibrary { DataAccess = (WeltaRia.Data.IDataAccess)new BrandLibraries(clientFolder).GetTransparentProxy() };
         }

@@ -383,9 +383,10 @@ namespace WeltaRia.BusinessLogic
 
         /// <summary>
         /// The step set the configuration is walked through: the one the first window's PK picks
-        /// (its GetStepsForWindow hook, run through the window's library as the PK's other hooks are),
-        /// loaded by ID through the group's data access; else, and when the library has no such
-        /// hook, the current one. The state, null at every call, is not read.
+        /// (the GetStepsForWindow hook of PK library 210's transform logic, WindowQuestionFiltering,
+        /// where the PK's other question and transform hooks run), loaded by ID through the group's
+        /// data access; else, and when the brand has no PK library 210, the current one. The state,
+        /// null at every call, is not read.
         /// </summary>
         public static AvailableStepSetInformation GetStepsForConfiguration(AWindowGroup windowGroup, AvailableStepSetInformation currentSteps, object state)
         {
@@ -396,14 +397,7 @@ namespace WeltaRia.BusinessLogic
             }
 
             var results = new GetStepsForConfigurationResults { StepSetID = currentSteps == null ? 0 : currentSteps.ID };
-            try
-            {
-                window.LibraryObject.RunFunction("GetStepsForWindow", new GetStepsForConfigurationParams(), results, window);
-            }
-            catch (MissingMethodException)
-            {
-                return currentSteps;
-            }
+            window.LibraryObject.RunPKLibraryHook(210, "WindowQuestionFiltering", "GetStepsForWindow", new GetStepsForConfigurationParams(), results, window);
 
             if (results.StepSetID <= 0 || (currentSteps != null && currentSteps.ID == results.StepSetID))
             {
