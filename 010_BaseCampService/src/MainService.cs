@@ -398,8 +398,10 @@ namespace BaseCampService
             {
                 if (!m_bSkipColdStart)
                 {
+                    // Started once the field holds it: its first tick disposes the timer through the field.
                     m_oTimerColdStart = new System.Threading.Timer(new System.Threading.TimerCallback(ProcessColdStartEvents),
-                                                                   null, 0, MILLISECONDS_PER_SECOND * 10);
+                                                                   null, System.Threading.Timeout.Infinite, MILLISECONDS_PER_SECOND * 10);
+                    m_oTimerColdStart.Change(0, MILLISECONDS_PER_SECOND * 10);
                 }
             }
             catch (System.Exception ex)
