@@ -21,12 +21,12 @@ namespace BaseCampService.Tests
             Directory.CreateDirectory(sAppPath);
             string sLog = Path.Combine(sAppPath, "error.log");
             MethodInfo oStart = typeof(MainService).GetMethod("StartColdStartTimer", BindingFlags.Instance | BindingFlags.NonPublic);
-            bool bStop = false;
+            var oStop = new ManualResetEvent(false);
             for (int t = 0; t < 6; t++)
-                new Thread(() => { while (!bStop) Thread.SpinWait(1000); }) { IsBackground = true }.Start();
+                new Thread(() => { while (!oStop.WaitOne(0)) Thread.SpinWait(1000); }) { IsBackground = true }.Start();
             for (int i = 0; i < 20000; i++)
                 oStart.Invoke(new MainService(new LogFile(sLog), sAppPath), null);
-            bStop = true;
+            oStop.Set();
             Thread.Sleep(200);
             Assert.False(File.Exists(sLog), File.Exists(sLog) ? File.ReadAllText(sLog) : "");
             Directory.Delete(sAppPath, true);
