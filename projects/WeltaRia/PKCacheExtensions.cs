@@ -58,7 +58,16 @@ namespace WeltaRia
                 list = new PKLibraryCacheInfoList(library.GetType().Assembly);
                 data.PKLibraryCacheClass[id] = list;
             }
-            list[className] = new PKLibraryCacheInfo(library, library.GetType().Assembly, mruNumber, id, className, brandID);
+            // A listed class is filled in place: replacing the entry would change the list the data access's cache pass walks.
+            PKLibraryCacheInfo info;
+            if (list.TryGetValue(className, out info))
+            {
+                info.PKLibrary = library;
+                info.Assembly = library.GetType().Assembly;
+                info.MRUNumber = mruNumber;
+            }
+            else
+                list[className] = new PKLibraryCacheInfo(library, library.GetType().Assembly, mruNumber, id, className, brandID);
         }
 
         public static void AddWindowsetClass(this Dictionary<int, PKCachedData> brandCache, int brandID, int id, AWindowset windowset)

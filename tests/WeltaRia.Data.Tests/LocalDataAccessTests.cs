@@ -167,6 +167,7 @@ public class LocalDataAccessTests : IDisposable
             PKDataCache cache = new PKDataCache(PKCacheLogLevels.None);
             PKLibraryCacheInfoList classes = new PKLibraryCacheInfoList(typeof(Pricing).Assembly);
             classes.Add("Pricing", new PKLibraryCacheInfo(null, typeof(Pricing).Assembly, 0, 3, "Pricing", data.CurrentBrandID));
+            classes.Add("Labor", new PKLibraryCacheInfo(null, typeof(Pricing).Assembly, 0, 3, "Labor", data.CurrentBrandID));
             cache.BrandCache.Add(data.CurrentBrandID, new PKCachedData());
             cache.BrandCache[data.CurrentBrandID].PKLibraryCacheClass.Add(3, classes);
             PKDLLInfoByVersionList dlls = new PKDLLInfoByVersionList { new PKDLLInfoByVersion { PKDLLType = PKDLLTypes.PKLibrary, ID = 3, BrandID = data.CurrentBrandID, BaseDLLName = "PK3.dll" } };
@@ -176,6 +177,8 @@ public class LocalDataAccessTests : IDisposable
 
             AVSAPKLibrary cached = Assert.IsType<Pricing>(classes["Pricing"].PKLibrary);
             Assert.Same(cached, data.GetPKLibrary(3, "Pricing"));
+            // Each class the DLL holds is made, not only the first (refreshing one while listing them threw).
+            Assert.NotNull(data.GetPKLibrary(3, "Labor"));
         }
     }
 
