@@ -44,6 +44,45 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.Null(Priced(pricing, "Bronze"));
         }
 
+        [Fact]
+        public void AQuantityRuleMultipliesItsAdderByTheModifiersDefaultQuantity()
+        {
+            var labor = new PriceMod { ID = 1, Name = "Labor", Type = PriceModTypes.Unit, MaxValue = 1000, Temporary = false, DefaultQuantity = 3 };
+            string script = Generated(new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = labor, Action = SRActions.TimesQuantity, Adder = 25 });
+
+            Assert.Contains(".GetPriceModQuantity(\"Labor\")", script);
+            // Another assembly name than the first test's: the runtime keeps the first PK135 it loaded.
+            Assert.Equal("75", Priced(Loaded(script, "PK135Quantity"), "White"));
+        }
+
+        /// <summary>The pricing entry (PK library 135) the generator writes for the rule 'white direct set' with that action.</summary>
+        private static string Generated(PricingRuleAction action)
+        {
+            var rule = (RuleDefinition)typeof(ScriptGeneratorTests).GetMethod("HideColonialWhereWhite", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+            rule.RuleType = SimpleRuleTypes.Pricing;
+            rule.ActionInformation = action;
+            var data = new ScriptGeneratorTests.RulesInMemory();
+            data.Support.PriceMods.Add(action.TargetPriceMod);
+            data.Rules[SimpleRuleTypes.Pricing] = new RuleDefinitionList { rule };
+            data.Scripts[135] = "Imports WeltaRia.PKLibrary\nPublic Class Pricing\n    Inherits NonCS_Pricing\nEnd Class\n";
+            var messages = new List<string>();
+            var generator = new ScriptGenerator(new GenerateScriptOptions { GenerateAllPricing = true }, (WeltaRiaEditor.Data.IEditorDataAccess)data.GetTransparentProxy());
+            generator.StatusMessage += (caller, args) => messages.Add(args.Message);
+            Assert.True(generator.GenerateScript(null), string.Join(Environment.NewLine, messages));
+            return data.Scripts[135];
+        }
+
+        /// <summary>The script compiled as PK135.dll in a client folder's library folder, where the class factory looks, and its Pricing class from the factory.</summary>
+        private static WeltaRia.PKLibrary.NonCS_Pricing Loaded(string script, string assemblyName)
+        {
+            string client = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
+            Directory.CreateDirectory(Path.Combine(client, "library"));
+            File.Copy(ScriptGeneratorTests.CompiledLibrary(script, "WeltaRia.PKLibrary", assemblyName), Path.Combine(client, "library", "PK135.dll"));
+            var factory = new TelvoTia();
+            factory.Initialize(false, null, client, "Company", client, null, (int)CompiledPKDLLTypes.VBNET, null, null, -1, false, false, string.Empty, false, false, PKCacheLogLevels.None, false);
+            return (WeltaRia.PKLibrary.NonCS_Pricing)factory.GetObject("pklibrary", "135", "Pricing", 0);
+        }
+
         /// <summary>The Labor modifier the pricing gives a common holding one unit of that color, in price book 1; null when it gives none.</summary>
         private static string Priced(WeltaRia.PKLibrary.NonCS_Pricing pricing, string color)
         {

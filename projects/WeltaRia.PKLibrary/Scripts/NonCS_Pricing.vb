@@ -17,6 +17,10 @@ Public MustInherit Class NonCS_Pricing
         Public Sub New(ByVal Name As String, ByVal Temporary As Boolean, ByVal ID As Integer, ByVal MinValue As Single, ByVal MaxValue As Single)
             Me.New(Name, Temporary, ID, MinValue, MaxValue, -1.0F, "", ScriptPriceModCategory.None, "")
         End Sub
+        ''' <summary>The form the generator writes for a standard PK before 1035 with a default quantity, and its profile category.</summary>
+        Public Sub New(ByVal Name As String, ByVal Temporary As Boolean, ByVal ID As Integer, ByVal MinValue As Single, ByVal MaxValue As Single, ByVal DefaultValue As Single, Optional ByVal Description As String = "")
+            Me.New(Name, Temporary, ID, MinValue, MaxValue, DefaultValue, Description, ScriptPriceModCategory.None, "")
+        End Sub
         Public Sub New(ByVal Name As String, ByVal Temporary As Boolean, ByVal ID As Integer, ByVal MinValue As Single, ByVal MaxValue As Single, ByVal DefaultValue As Single, ByVal Description As String, ByVal Category As ScriptPriceModCategory, ByVal Note As String)
             Me.Name = Name
             Me.Temporary = Temporary
@@ -27,6 +31,7 @@ Public MustInherit Class NonCS_Pricing
             Me.Description = Description
             Me.Category = Category
             Me.Note = Note
+            If DefaultValue > -1 Then Me.Quantity = DefaultValue
         End Sub
         Public Property Name As String
         Public Property ID As Integer
@@ -40,6 +45,10 @@ Public MustInherit Class NonCS_Pricing
         ''' <summary>The amount, kept within MinValue and MaxValue; IsSet once a rule set it.</summary>
         Public Property Value As Single
         Public Property IsSet As Boolean
+
+        ''' <summary>The quantity (from the default quantity the generator writes sixth, when it is over -1) and the item number a rule set.</summary>
+        Public Property Quantity As Single
+        Public Property ItemNumber As Single
 
         ''' <summary>True for a modifier that is not kept with the price; true when it is shown even at 0.</summary>
         Public Property Temporary As Boolean
@@ -79,6 +88,22 @@ Public MustInherit Class NonCS_Pricing
             Dim fTotal As Single = 0
             For Each oContainer As PriceModContainer In Me
                 fTotal += oContainer.GetPriceModValue(Name, SubUnitType)
+            Next
+            Return fTotal
+        End Function
+
+        ''' <summary>The quantities of the modifier of that name in the containers (or on their sub-units of that kind), added up.</summary>
+        Public Function GetPriceModQuantity(ByVal Name As String) As Single
+            Dim fTotal As Single = 0
+            For Each oContainer As PriceModContainer In Me
+                fTotal += oContainer.GetPriceModQuantity(Name)
+            Next
+            Return fTotal
+        End Function
+        Public Function GetPriceModQuantity(ByVal Name As String, ByVal SubUnitType As SubUnitTypes) As Single
+            Dim fTotal As Single = 0
+            For Each oContainer As PriceModContainer In Me
+                fTotal += oContainer.GetPriceModQuantity(Name, SubUnitType)
             Next
             Return fTotal
         End Function
@@ -130,6 +155,39 @@ Public MustInherit Class NonCS_Pricing
             Dim fTotal As Single = 0
             For Each oSubUnit As PriceModContainer In lSubUnits(SubUnitType)
                 fTotal += oSubUnit.GetPriceModValue(Name)
+            Next
+            Return fTotal
+        End Function
+
+        ''' <summary>Sets the quantity, or the item number, of the modifier of that name; False when there is none.</summary>
+        Public Function SetPriceModQuantity(ByVal Name As String, ByVal Quantity As Single) As Boolean
+            Dim oMod As ScriptPriceMod = lPriceMods.FindByName(Name)
+            If oMod Is Nothing Then Return False
+            oMod.Quantity = Quantity
+            Return True
+        End Function
+        Public Function SetPriceModItemNumber(ByVal Name As String, ByVal ItemNumber As Single) As Boolean
+            Dim oMod As ScriptPriceMod = lPriceMods.FindByName(Name)
+            If oMod Is Nothing Then Return False
+            oMod.ItemNumber = ItemNumber
+            Return True
+        End Function
+
+        ''' <summary>The quantity, or the item number, of the modifier of that name; 0 when there is none.</summary>
+        Public Function GetPriceModQuantity(ByVal Name As String) As Single
+            Dim oMod As ScriptPriceMod = lPriceMods.FindByName(Name)
+            Return If(oMod Is Nothing, 0, oMod.Quantity)
+        End Function
+        Public Function GetPriceModItemNumber(ByVal Name As String) As Single
+            Dim oMod As ScriptPriceMod = lPriceMods.FindByName(Name)
+            Return If(oMod Is Nothing, 0, oMod.ItemNumber)
+        End Function
+
+        ''' <summary>The quantities of the modifier of that name on the sub-units of that kind, added up.</summary>
+        Public Function GetPriceModQuantity(ByVal Name As String, ByVal SubUnitType As SubUnitTypes) As Single
+            Dim fTotal As Single = 0
+            For Each oSubUnit As PriceModContainer In lSubUnits(SubUnitType)
+                fTotal += oSubUnit.GetPriceModQuantity(Name)
             Next
             Return fTotal
         End Function
