@@ -15,31 +15,12 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         public void APriceRuleWithoutAStandardVariableIsWrittenFromItsAdderAndPricesAUnitWhereItsConditionHolds()
         {
             var labor = new PriceMod { ID = 1, Name = "Labor", Type = PriceModTypes.Unit, MaxValue = 1000, Temporary = false };
-            var rule = (RuleDefinition)typeof(ScriptGeneratorTests).GetMethod("HideColonialWhereWhite", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
-            rule.RuleType = SimpleRuleTypes.Pricing;
-            rule.ActionInformation = new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = labor, Action = SRActions.Set, Adder = 25 };
-            var data = new ScriptGeneratorTests.RulesInMemory();
-            data.Support.PriceMods.Add(labor);
-            data.Rules[SimpleRuleTypes.Pricing] = new RuleDefinitionList { rule };
-            data.Scripts[135] = "Imports WeltaRia.PKLibrary\nPublic Class Pricing\n    Inherits NonCS_Pricing\nEnd Class\n";
-            var messages = new List<string>();
-            var generator = new ScriptGenerator(new GenerateScriptOptions { GenerateAllPricing = true }, (WeltaRiaEditor.Data.IEditorDataAccess)data.GetTransparentProxy());
-            generator.StatusMessage += (caller, args) => messages.Add(args.Message);
+            string script = Generated(new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = labor, Action = SRActions.Set, Adder = 25 });
 
-            Assert.True(generator.GenerateScript(null), string.Join(Environment.NewLine, messages));
-
-            string script = data.Scripts[135];
             Assert.Contains("tmpCondition = winProps.iPType = ProductTypes.DirectSet AndAlso winProps.QV2_Options_ColorAnswer = \"White\"", script);
             Assert.Contains("fVal = 0.0F", script);
             Assert.Contains("fVal = fVal + 25", script);
-
-            // The pricing entry (PK library 135) in a client folder's library folder, where the class factory looks for PK<ID>.dll.
-            string client = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
-            Directory.CreateDirectory(Path.Combine(client, "library"));
-            File.Copy(ScriptGeneratorTests.CompiledLibrary(script, "WeltaRia.PKLibrary", "PK135"), Path.Combine(client, "library", "PK135.dll"));
-            var factory = new TelvoTia();
-            factory.Initialize(false, null, client, "Company", client, null, (int)CompiledPKDLLTypes.VBNET, null, null, -1, false, false, string.Empty, false, false, PKCacheLogLevels.None, false);
-            var pricing = (WeltaRia.PKLibrary.NonCS_Pricing)factory.GetObject("pklibrary", "135", "Pricing", 0);
+            var pricing = Loaded(script, "PK135");
             Assert.Equal("25", Priced(pricing, "White"));
             Assert.Null(Priced(pricing, "Bronze"));
         }
@@ -55,14 +36,28 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.Equal("75", Priced(Loaded(script, "PK135Quantity"), "White"));
         }
 
+        [Fact]
+        public void AWindowsetRuleReadsItsUnitsThroughTheWindowsetsListOfUnitContainers()
+        {
+            var labor = new PriceMod { ID = 1, Name = "Labor", Type = PriceModTypes.Windowset, MaxValue = 1000, Temporary = false };
+            var hours = new PriceMod { ID = 2, Name = "Hours", Type = PriceModTypes.Unit, MaxValue = 1000, Temporary = true, DefaultQuantity = 3 };
+            string script = Generated(new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = labor, Action = SRActions.Set, ValuePriceModID = 2, ValuePriceMod = hours, ValuePriceModProperty = PriceModProperties.Quantity }, hours);
+
+            Assert.Contains("lwindowsetUnitPMC = m_lWindowsetUnitPriceMods(iWindowset)", script);
+            Assert.Contains("lwindowsetUnitPMC.GetPriceModQuantity(\"Hours\")", script);
+            var pricing = Loaded(script, "PK135Windowset");
+            Assert.Equal("3", Priced(pricing, "White", true));
+        }
+
         /// <summary>The pricing entry (PK library 135) the generator writes for the rule 'white direct set' with that action.</summary>
-        private static string Generated(PricingRuleAction action)
+        private static string Generated(PricingRuleAction action, params PriceMod[] otherMods)
         {
             var rule = (RuleDefinition)typeof(ScriptGeneratorTests).GetMethod("HideColonialWhereWhite", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
             rule.RuleType = SimpleRuleTypes.Pricing;
             rule.ActionInformation = action;
             var data = new ScriptGeneratorTests.RulesInMemory();
             data.Support.PriceMods.Add(action.TargetPriceMod);
+            data.Support.PriceMods.AddRange(otherMods);
             data.Rules[SimpleRuleTypes.Pricing] = new RuleDefinitionList { rule };
             data.Scripts[135] = "Imports WeltaRia.PKLibrary\nPublic Class Pricing\n    Inherits NonCS_Pricing\nEnd Class\n";
             var messages = new List<string>();
@@ -84,10 +79,17 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         /// <summary>The Labor modifier the pricing gives a common holding one unit of that color, in price book 1; null when it gives none.</summary>
-        private static string Priced(WeltaRia.PKLibrary.NonCS_Pricing pricing, string color)
+        private static string Priced(WeltaRia.PKLibrary.NonCS_Pricing pricing, string color, bool inAWindowset = false)
         {
             var common = new VSACommon { LibraryObject = new VSALibrary { Quote = new TormeVex.Quotation.clsQuotation { PriceBook = 1 } } };
-            common.Windows.Add((AWindow)typeof(ScriptGeneratorTests).GetMethod("Unit", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { color }));
+            var unit = (AWindow)typeof(ScriptGeneratorTests).GetMethod("Unit", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { color });
+            common.Windows.Add(unit);
+            if (inAWindowset)
+            {
+                var windowset = new AWindowset();
+                windowset.Windows.Add(unit);
+                common.WindowSets.Add(windowset);
+            }
             pricing.Pricing(common);
             return common.PricingModifiers.Cast<TormeVex.NameValue.clsNameValueVisible>().Where(m => m.Name == "Labor").Select(m => m.Value).SingleOrDefault();
         }

@@ -274,6 +274,8 @@ Public MustInherit Class NonCS_Pricing
     Protected m_lUnitPriceMods As New PriceModContainerList
     Protected m_lMullPriceMods As New PriceModContainerList
     Protected m_lWindowsetPriceMods As New PriceModContainerList
+    ''' <summary>For each window set, by its index, the containers of the units it holds.</summary>
+    Protected m_lWindowsetUnitPriceMods As New List(Of PriceModContainerList)
     Protected m_CommonPriceMods As New PriceModContainer
 
     ''' <summary>What the rules set, in the order they ran.</summary>
@@ -370,7 +372,8 @@ Public MustInherit Class NonCS_Pricing
 
     ''' <summary>
     ''' The quote's price book, switched while the book's ChoosePriceBook_PB&lt;book&gt; names another one
-    ''' not yet chosen; a container of price modifiers for each unit, mull and window set of the common,
+    ''' not yet chosen; a container of price modifiers for each unit, mull and window set of the common
+    ''' (and for each window set the list of its units' containers),
     ''' given the book's modifiers by its SetupPriceRules_PB&lt;book&gt;; then the book's rules, and the
     ''' modifiers copied to the common.
     ''' </summary>
@@ -394,6 +397,12 @@ Public MustInherit Class NonCS_Pricing
         m_lWindowsetPriceMods.Clear()
         For Each oWindowset As AWindowset In m_Common.WindowSets
             m_lWindowsetPriceMods.Add(New PriceModContainer With {.ContainingWindowset = oWindowset})
+        Next
+        m_lWindowsetUnitPriceMods.Clear()
+        For Each oWindowset As AWindowset In m_Common.WindowSets
+            Dim lUnits As New PriceModContainerList
+            lUnits.AddRange(m_lUnitPriceMods.Where(Function(u) oWindowset.Windows.Contains(u.ContainingUnit)))
+            m_lWindowsetUnitPriceMods.Add(lUnits)
         Next
         m_CommonPriceMods = New PriceModContainer
         RunPriceBookMethod("SetupPriceRules_PB")
