@@ -49,13 +49,25 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.Equal("3", Priced(pricing, "White", true));
         }
 
+        [Fact]
+        public void AStandardPK1035ModifierIsWrittenWithItsCategoryAndPrices()
+        {
+            var labor = new PriceMod { ID = 1, Name = "Labor", Type = PriceModTypes.Unit, MaxValue = 1000, Temporary = false, Category = PriceModCategory.Promotion };
+            string script = Generated(new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = labor, Action = SRActions.Set, Adder = 25 }, "1035.0.0.0");
+
+            Assert.Contains("ScriptPriceModCategory.Promotion", script);
+            Assert.Equal("25", Priced(Loaded(script, "PK135Category"), "White"));
+        }
+
         /// <summary>The pricing entry (PK library 135) the generator writes for the rule 'white direct set' with that action.</summary>
-        private static string Generated(PricingRuleAction action, params PriceMod[] otherMods)
+        private static string Generated(PricingRuleAction action, params PriceMod[] otherMods) => Generated(action, "3.5.1020.0", otherMods);
+
+        private static string Generated(PricingRuleAction action, string standardPKVersion, params PriceMod[] otherMods)
         {
             var rule = (RuleDefinition)typeof(ScriptGeneratorTests).GetMethod("HideColonialWhereWhite", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
             rule.RuleType = SimpleRuleTypes.Pricing;
             rule.ActionInformation = action;
-            var data = new ScriptGeneratorTests.RulesInMemory();
+            var data = new ScriptGeneratorTests.RulesInMemory { StandardPKVersion = standardPKVersion };
             data.Support.PriceMods.Add(action.TargetPriceMod);
             data.Support.PriceMods.AddRange(otherMods);
             data.Rules[SimpleRuleTypes.Pricing] = new RuleDefinitionList { rule };

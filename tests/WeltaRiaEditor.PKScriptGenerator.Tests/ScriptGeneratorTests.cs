@@ -18,6 +18,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             public readonly Dictionary<SimpleRuleTypes, RuleDefinitionList> Rules = new Dictionary<SimpleRuleTypes, RuleDefinitionList>();
             public readonly Dictionary<int, string> Scripts = new Dictionary<int, string>();
             public RuleSupportRecords Support = new RuleSupportRecords { PriceMods = new PriceModList() };
+            public string StandardPKVersion = "3.5.1020.0";
 
             public RulesInMemory() : base(typeof(IEditorDataAccess)) { }
 
@@ -29,7 +30,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
                 switch (call.MethodName)
                 {
                     case "get_DBAppVersion": result = "3.5.1020.0"; break;
-                    case "get_StandardPKVersion": result = "3.5.1020.0"; break;
+                    case "get_StandardPKVersion": result = StandardPKVersion; break;
                     case "UseDynamicNFRCRatings": args[0] = false; result = false; break;
                     case "GetTemplateSettings": result = new TemplateSettings(); break;
                     case "GetFullRules":

@@ -4,11 +4,14 @@
 Public MustInherit Class NonCS_Pricing
     Inherits VSAPKLibrary
 
-    ''' <summary>The kind of a price modifier.</summary>
+    ''' <summary>The kind of a price modifier; the generator writes Discount, Promotion or CatalogListPrice for a standard PK 1035 and later (no part numbers them, and nothing reads their numbers).</summary>
     Public Enum ScriptPriceModCategory
         None
         Standard
         eSalesPricing
+        Discount
+        Promotion
+        CatalogListPrice
     End Enum
 
     ''' <summary>One price modifier of a unit, mull, window set or the order: its name, limits and amount.</summary>
