@@ -4,11 +4,14 @@
 Public MustInherit Class NonCS_Pricing
     Inherits VSAPKLibrary
 
-    ''' <summary>The kind of a price modifier.</summary>
+    ''' <summary>The kind of a price modifier; the generator writes Discount, Promotion or CatalogListPrice for a standard PK 1035 and later (no part numbers them, and nothing reads their numbers).</summary>
     Public Enum ScriptPriceModCategory
         None
         Standard
         eSalesPricing
+        Discount
+        Promotion
+        CatalogListPrice
     End Enum
 
     ''' <summary>One price modifier of a unit, mull, window set or the order: its name, limits and amount.</summary>
@@ -16,6 +19,10 @@ Public MustInherit Class NonCS_Pricing
         ''' <summary>The form the generator writes for a standard PK before 1035 with no default quantity: no default (-1), description, category or note.</summary>
         Public Sub New(ByVal Name As String, ByVal Temporary As Boolean, ByVal ID As Integer, ByVal MinValue As Single, ByVal MaxValue As Single)
             Me.New(Name, Temporary, ID, MinValue, MaxValue, -1.0F, "", ScriptPriceModCategory.None, "")
+        End Sub
+        ''' <summary>The form the generator writes for a standard PK before 1035 with a default quantity, and its profile category.</summary>
+        Public Sub New(ByVal Name As String, ByVal Temporary As Boolean, ByVal ID As Integer, ByVal MinValue As Single, ByVal MaxValue As Single, ByVal DefaultValue As Single, Optional ByVal Description As String = "")
+            Me.New(Name, Temporary, ID, MinValue, MaxValue, DefaultValue, Description, ScriptPriceModCategory.None, "")
         End Sub
         Public Sub New(ByVal Name As String, ByVal Temporary As Boolean, ByVal ID As Integer, ByVal MinValue As Single, ByVal MaxValue As Single, ByVal DefaultValue As Single, ByVal Description As String, ByVal Category As ScriptPriceModCategory, ByVal Note As String)
             Me.Name = Name
@@ -27,6 +34,7 @@ Public MustInherit Class NonCS_Pricing
             Me.Description = Description
             Me.Category = Category
             Me.Note = Note
+            If DefaultValue > -1 Then Me.Quantity = DefaultValue
         End Sub
         Public Property Name As String
         Public Property ID As Integer
@@ -40,6 +48,10 @@ Public MustInherit Class NonCS_Pricing
         ''' <summary>The amount, kept within MinValue and MaxValue; IsSet once a rule set it.</summary>
         Public Property Value As Single
         Public Property IsSet As Boolean
+
+        ''' <summary>The quantity (from the default quantity the generator writes sixth, when it is over -1) and the item number a rule set.</summary>
+        Public Property Quantity As Single
+        Public Property ItemNumber As Single
 
         ''' <summary>True for a modifier that is not kept with the price; true when it is shown even at 0.</summary>
         Public Property Temporary As Boolean
@@ -79,6 +91,22 @@ Public MustInherit Class NonCS_Pricing
             Dim fTotal As Single = 0
             For Each oContainer As PriceModContainer In Me
                 fTotal += oContainer.GetPriceModValue(Name, SubUnitType)
+            Next
+            Return fTotal
+        End Function
+
+        ''' <summary>The quantities of the modifier of that name in the containers (or on their sub-units of that kind), added up.</summary>
+        Public Function GetPriceModQuantity(ByVal Name As String) As Single
+            Dim fTotal As Single = 0
+            For Each oContainer As PriceModContainer In Me
+                fTotal += oContainer.GetPriceModQuantity(Name)
+            Next
+            Return fTotal
+        End Function
+        Public Function GetPriceModQuantity(ByVal Name As String, ByVal SubUnitType As SubUnitTypes) As Single
+            Dim fTotal As Single = 0
+            For Each oContainer As PriceModContainer In Me
+                fTotal += oContainer.GetPriceModQuantity(Name, SubUnitType)
             Next
             Return fTotal
         End Function
@@ -130,6 +158,39 @@ Public MustInherit Class NonCS_Pricing
             Dim fTotal As Single = 0
             For Each oSubUnit As PriceModContainer In lSubUnits(SubUnitType)
                 fTotal += oSubUnit.GetPriceModValue(Name)
+            Next
+            Return fTotal
+        End Function
+
+        ''' <summary>Sets the quantity, or the item number, of the modifier of that name; False when there is none.</summary>
+        Public Function SetPriceModQuantity(ByVal Name As String, ByVal Quantity As Single) As Boolean
+            Dim oMod As ScriptPriceMod = lPriceMods.FindByName(Name)
+            If oMod Is Nothing Then Return False
+            oMod.Quantity = Quantity
+            Return True
+        End Function
+        Public Function SetPriceModItemNumber(ByVal Name As String, ByVal ItemNumber As Single) As Boolean
+            Dim oMod As ScriptPriceMod = lPriceMods.FindByName(Name)
+            If oMod Is Nothing Then Return False
+            oMod.ItemNumber = ItemNumber
+            Return True
+        End Function
+
+        ''' <summary>The quantity, or the item number, of the modifier of that name; 0 when there is none.</summary>
+        Public Function GetPriceModQuantity(ByVal Name As String) As Single
+            Dim oMod As ScriptPriceMod = lPriceMods.FindByName(Name)
+            Return If(oMod Is Nothing, 0, oMod.Quantity)
+        End Function
+        Public Function GetPriceModItemNumber(ByVal Name As String) As Single
+            Dim oMod As ScriptPriceMod = lPriceMods.FindByName(Name)
+            Return If(oMod Is Nothing, 0, oMod.ItemNumber)
+        End Function
+
+        ''' <summary>The quantities of the modifier of that name on the sub-units of that kind, added up.</summary>
+        Public Function GetPriceModQuantity(ByVal Name As String, ByVal SubUnitType As SubUnitTypes) As Single
+            Dim fTotal As Single = 0
+            For Each oSubUnit As PriceModContainer In lSubUnits(SubUnitType)
+                fTotal += oSubUnit.GetPriceModQuantity(Name)
             Next
             Return fTotal
         End Function
@@ -216,6 +277,8 @@ Public MustInherit Class NonCS_Pricing
     Protected m_lUnitPriceMods As New PriceModContainerList
     Protected m_lMullPriceMods As New PriceModContainerList
     Protected m_lWindowsetPriceMods As New PriceModContainerList
+    ''' <summary>For each window set, by its index, the containers of the units it holds.</summary>
+    Protected m_lWindowsetUnitPriceMods As New List(Of PriceModContainerList)
     Protected m_CommonPriceMods As New PriceModContainer
 
     ''' <summary>What the rules set, in the order they ran.</summary>
@@ -312,7 +375,8 @@ Public MustInherit Class NonCS_Pricing
 
     ''' <summary>
     ''' The quote's price book, switched while the book's ChoosePriceBook_PB&lt;book&gt; names another one
-    ''' not yet chosen; a container of price modifiers for each unit, mull and window set of the common,
+    ''' not yet chosen; a container of price modifiers for each unit, mull and window set of the common
+    ''' (and for each window set the list of its units' containers),
     ''' given the book's modifiers by its SetupPriceRules_PB&lt;book&gt;; then the book's rules, and the
     ''' modifiers copied to the common.
     ''' </summary>
@@ -336,6 +400,12 @@ Public MustInherit Class NonCS_Pricing
         m_lWindowsetPriceMods.Clear()
         For Each oWindowset As AWindowset In m_Common.WindowSets
             m_lWindowsetPriceMods.Add(New PriceModContainer With {.ContainingWindowset = oWindowset})
+        Next
+        m_lWindowsetUnitPriceMods.Clear()
+        For Each oWindowset As AWindowset In m_Common.WindowSets
+            Dim lUnits As New PriceModContainerList
+            lUnits.AddRange(m_lUnitPriceMods.Where(Function(u) oWindowset.Windows.Contains(u.ContainingUnit)))
+            m_lWindowsetUnitPriceMods.Add(lUnits)
         Next
         m_CommonPriceMods = New PriceModContainer
         RunPriceBookMethod("SetupPriceRules_PB")
