@@ -136,18 +136,29 @@ namespace PKTestHarness.Tests
             clsApplicationObject appObject;
             Assert.True(PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKTestHarness, null, "", "", "", "", "", out config, out appObject));
             var marked = new List<string>();
+            const string secondTitle = "Select the second file to compare";
+            bool secondChosen = false;
+            // The harness asks again in the same open dialog, for the second file: whether the dialog
+            // closer below or this timer finds it first, it is answered once.
+            Action<Form> chooseSecond = dialog =>
+            {
+                if (!secondChosen)
+                {
+                    secondChosen = true;
+                    ChooseFile(dialog, second);
+                }
+            };
             using (FormNewTestHarness form = new FormNewTestHarness(config, appObject, null, default(ZALDETIA.PKTesting.TestHarnessExecutionMode), null))
             using (Timer secondFile = new Timer { Interval = 20 })
             {
                 form.Show();
-                // The harness asks again in the same open dialog, for the second file.
                 secondFile.Tick += (s, e) =>
                 {
-                    Form dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.Text == "Select the second file to compare");
+                    Form dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.Text == secondTitle);
                     if (dialog != null)
                     {
                         secondFile.Stop();
-                        ChooseFile(dialog, second);
+                        chooseSecond(dialog);
                     }
                 };
                 secondFile.Start();
@@ -157,6 +168,10 @@ namespace PKTestHarness.Tests
                     {
                         ListView rows = f.Controls.OfType<ListView>().Single();
                         marked.AddRange(rows.Items.Cast<ListViewItem>().Where(i => i.BackColor != rows.BackColor).Select(i => i.Text));
+                    }
+                    else if (f.Text == secondTitle)
+                    {
+                        chooseSecond(f);
                     }
                     else
                     {
