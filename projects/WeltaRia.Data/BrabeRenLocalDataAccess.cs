@@ -19,7 +19,6 @@ namespace WeltaRia.Data
     internal static class BrabeRenLocalDataAccess
     {
         private const string cLeadTimeCodesTable = "CREATE TABLE IF NOT EXISTS LeadTimeCodes (Code TEXT, LeadTime INT)";
-        private const string cTransformationPKInfoTable = "CREATE TABLE IF NOT EXISTS TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased DATETIME)";
 
         internal static Guid GetShippingBranchID(string databasePath, string branchName)
         {
@@ -51,7 +50,7 @@ namespace WeltaRia.Data
         internal static TransformationPKInfoList GetTransformationPKInfoStatic(string databasePath)
         {
             TransformationPKInfoList result = new TransformationPKInfoList();
-            Read(databasePath, cTransformationPKInfoTable, "SELECT PKVersion, BrandID, IsTransformationRelease, DateReleased FROM TransformationPKInfo", reader =>
+            Read(databasePath, ZALDETIA.LocalDataAccess.clsDataAccess.cTransformationPKInfoTable, "SELECT PKVersion, BrandID, IsTransformationRelease, DateReleased FROM TransformationPKInfo", reader =>
                 result.Add(new TransformationPKInfo
                 {
                     PKVersion = Convert.ToInt32(reader[0]),

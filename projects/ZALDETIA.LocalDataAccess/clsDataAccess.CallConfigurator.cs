@@ -14,8 +14,8 @@ namespace ZALDETIA.LocalDataAccess
     /// </summary>
     public partial class clsDataAccess
     {
-        /// <summary>The server's transformation releases, which the local store keeps; created on the first read when missing, as the reports' table.</summary>
-        private const string cTransformationPKInfoTable = "CREATE TABLE IF NOT EXISTS TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased DATETIME)";
+        /// <summary>The server's transformation releases, which the local store keeps; created on the first read when missing, as the reports' table (WeltaRia.Data's reader of the client database creates it the same way).</summary>
+        public const string cTransformationPKInfoTable = "CREATE TABLE IF NOT EXISTS TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased DATETIME)";
 
         private const string VersionSelect = "SELECT Versions.VersionID, Versions.ConfiguratorID, Versions.PKVersion, Versions.IncrementalPKType, Versions.WorkingPath, Configurators.ConfiguratorType, " +
             "Configurators.ConfiguratorName, Configurators.AssemblyName, Configurators.ClassName, Versions.* FROM Versions INNER JOIN Configurators ON Configurators.ConfiguratorID = Versions.ConfiguratorID";
