@@ -204,6 +204,12 @@ namespace WeltaRiaEditor.Program.Tests
                         xmlEditors.Add(f.Text + ": " + f.Controls.OfType<TextBox>().Single().Text);
                     if (f is FormMarketingText)
                     {
+                        // The answer may come while the load's progress box is still up: wait for the load.
+                        for (int i = 0; i < 500 && Application.OpenForms.OfType<TormeVex.ZALDETIAThreadBox4>().Any(b => b.Visible); i++)
+                        {
+                            Application.DoEvents();
+                            System.Threading.Thread.Sleep(10);
+                        }
                         var row = ((TenTec.Windows.iGridLib.iGrid)f.Controls.Find("igMarketingText", true)[0]).Rows[0];
                         marketingRow = new[] { (string)row.Cells[0].Value, (string)row.Cells[2].Value };
                     }
