@@ -381,7 +381,7 @@ namespace WeltaRia.Data
 
                 // This reuses the product list parameter added by BuildProductListTileCommand. The
                 // join to WindowSets drops mappings to window sets that no longer exist.
-                query.CommandText = "select tw.ProductListTileID, tw.WindowSetID from ProductListTilesToWindowSets tw inner join WindowSets w on tw.WindowSetID = w.WindowSetID where tw.ProductListTileID in (select tl.ProductListTileID from ProductListTileToProductList tl where tl.ProductListID = @ProductListID)";
+                query.CommandText = "select tw.ProductListTileID, tw.WindowSetID from ProductListTilesToWindowSets tw inner join WindowSets w on tw.WindowSetID = w.WindowSetID where tw.ProductListTileID in (select tl.ProductListTileID from ProductListTileToProductList tl where tl.ProductListID = @productListID)";
 
                 using (IDataReader reader = query.ExecuteReader())
                 {

@@ -367,6 +367,30 @@ public class LocalDataAccessTests : IDisposable
         }
     }
 
+    [Fact]
+    public void AProductListsTilesAreReadWithTheirWindowSets()
+    {
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.SchemaV9_5,
+                "CREATE TABLE ProductListQuestions (QuestionID text, DisplayName text, BackendName text, QuestionOrder int, InfoLinkURL text, HelpText text)",
+                "CREATE TABLE ProductListAnswers (AnswerID text, DisplayName text, BackendName text, AnswerOrder int, InfoLinkURL text, HelpText text, HelpImage text)",
+                "CREATE TABLE ProductListQuestionsToAnswers (ProductListID int, QuestionID text, AnswerID text)",
+                "CREATE TABLE ProductListTiles (ID int, BackendName text, DisplayName text, ImageLocation text, Header text, Description text, InfoLinkURL text, DisplayOrder int)",
+                "INSERT INTO ProductListTiles VALUES (1, 'DH', 'Double Hung', NULL, NULL, NULL, NULL, 1), (2, 'None', 'No window set', NULL, NULL, NULL, NULL, 2)",
+                "CREATE TABLE ProductListTileToProductList (ProductListTileID int, ProductListID int)",
+                "INSERT INTO ProductListTileToProductList VALUES (1, 5), (2, 5)",
+                "CREATE TABLE ProductListTilesToWindowSets (ProductListTileID int, WindowSetID int)",
+                "INSERT INTO ProductListTilesToWindowSets VALUES (1, 7)",
+                "CREATE TABLE ProductListTileToProductListAnswer (ProductListTileID int, ProductListQuestionID text, ProductListAnswerID text)");
+        using (LocalDataAccess data = Open())
+        {
+            // The configurator's product list (WeltaRia.BusinessLogic's LoadProductList): a tile with no window set is dropped.
+            data.LoadProductList(5, null, out var tiles, out var questions);
+
+            Assert.Equal(new[] { 7 }, Assert.Single(tiles).WindowSetIds);
+            Assert.Empty(questions);
+        }
+    }
+
     private class Pricing : AVSAPKLibrary { }
 
     /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class, the generic grille application and library.</summary>
