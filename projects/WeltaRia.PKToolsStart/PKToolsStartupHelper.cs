@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Globalization;
 using System.IO;
 using System.Linq;
@@ -70,6 +71,10 @@ namespace WeltaRiaEditor
             user.LocalMode = string.IsNullOrEmpty(appConfig.SQLServerConnectionString);
             if (!user.LocalMode)
                 appObject.CreateRemoteDataAccessSQL(true);
+            // The user's brands, which the tools' brand filters read: the server's, as user management
+            // (029) loads a user's, else the local store's, every brand where it lists none for the user.
+            if (config.EnableBrands && config.EnableBrandFiltering)
+                user.BrandIDs = user.LocalMode ? LocalBrandIDs(appObject.LocalDataAccess, user.UserID) : appObject.RemoteDataAccessSQL.GetUsersToBrands(user.UserID);
 
             if (!TerminalServicesStartup.DoTerminalServicesStartupProcessing(new TerminalServicesStartup.TerminalServicesStartupParameters(appObject, null),
                     runningTerminalServicesStartupProcessing, applicationName))
@@ -78,6 +83,12 @@ namespace WeltaRiaEditor
                 return false;
             }
             return true;
+        }
+
+        private static List<int> LocalBrandIDs(ZALDETIA.LocalDataAccess.clsDataAccess localDataAccess, Guid userID)
+        {
+            localDataAccess.GetUserBrandAccess(userID, out bool allBrands, out List<int> brandIDs);
+            return allBrands ? localDataAccess.GetAllBrands(true).Select(b => b.BrandID).ToList() : brandIDs;
         }
 
         /// <summary>

@@ -26,6 +26,7 @@ namespace WeltaRia.PKToolsStart.Tests
         {
             File.Delete(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName));
             File.Delete(Path.Combine(m_sApp, "Braberen.sdf"));
+            File.Delete(Path.Combine(m_sApp, "pktools.config.enc"));
             m_oService?.Stop();
         }
 
@@ -37,7 +38,8 @@ namespace WeltaRia.PKToolsStart.Tests
                 + "</AuthenticateUserSimpleResult><userID>" + userID + "</userID><sessionID>s1</sessionID></AuthenticateUserSimpleResponse>", out m_oService);
             File.WriteAllText(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName),
                 "<Configuration RemoteServer1=\"http://127.0.0.1:" + port + "\" SecureService=\"/SecureServices.asmx\" />");
-            File.WriteAllText(Path.Combine(m_sApp, "Braberen.sdf"), string.Empty);
+            if (!File.Exists(Path.Combine(m_sApp, "Braberen.sdf")))
+                File.WriteAllText(Path.Combine(m_sApp, "Braberen.sdf"), string.Empty);
             return PKToolsStartupHelper.BeforeMainForm(args, tool, selectCulture, "Run it from the client folder.", "Wait for the Autoloader.",
                 "Preparing your profile", "Terminal services failed.", "PK Test Harness", out config, out appObject);
         }
@@ -58,6 +60,27 @@ namespace WeltaRia.PKToolsStart.Tests
             Assert.Equal(m_sApp, appObject.AppPath);
             Assert.Contains("<userName>demo</userName>", m_lRequests[0]);
             Assert.Contains("<password>secret</password>", m_lRequests[0]);
+        }
+
+        [Fact]
+        public void WithBrandFilteringTheUserHasTheLocalStoresBrandsForTheUser()
+        {
+            Guid userID = Guid.NewGuid();
+            new TormeVex.Security.Encryption().Encrypt("<pktools><config EnableBrands=\"true\" EnableBrandFiltering=\"true\" /></pktools>", Path.Combine(m_sApp, "pktools.config.enc"));
+            string database = Path.Combine(m_sApp, "Braberen.sdf");
+            using (var connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + database))
+            using (var command = new System.Data.SQLite.SQLiteCommand("CREATE TABLE UsersToBrands (UserID GUID, BrandID INT); INSERT INTO UsersToBrands VALUES ('" + userID + "', 4)", connection))
+            {
+                connection.Open();
+                command.ExecuteNonQuery();
+            }
+            System.Data.SQLite.SQLiteConnection.ClearAllPools();
+            PKToolsConfig config;
+            clsApplicationObject appObject;
+            Assert.True(Start(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKToolsEditor, null, "true", userID, out config, out appObject));
+            System.Data.SQLite.SQLiteConnection.ClearAllPools();
+
+            Assert.Equal(new List<int> { 4 }, appObject.User.BrandIDs);
         }
 
         [Fact]
