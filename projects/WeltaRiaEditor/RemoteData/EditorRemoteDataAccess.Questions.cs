@@ -304,7 +304,9 @@ namespace WeltaRiaEditor.Data
                     {
                         var question = new Question
                         {
-                            QuestionID = (Guid)reader["QuestionID"],
+                            // The mull questions' IDs are ints (QuestionLevel.ExtensibleMullQuestions), which the rule builder reads as QuestionIDInt.
+                            QuestionID = reader["QuestionID"] is Guid id ? id : Guid.Empty,
+                            QuestionIDInt = reader["QuestionID"] is int intID ? intID : 0,
                             BackendName = reader["BackendName"].ToString(),
                             DisplayName = reader["DisplayName"] == DBNull.Value ? null : reader["DisplayName"].ToString(),
                             QuestionType = reader["QuestionType"] == DBNull.Value ? default(QuestionTypes) : (QuestionTypes)Convert.ToInt32(reader["QuestionType"])
