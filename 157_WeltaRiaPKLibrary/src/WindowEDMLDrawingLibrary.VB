@@ -43,8 +43,8 @@ Public Class WindowEDMLDrawingLibrary
             For Each oEDMLComp As AEDMLElement In oBaseElementIEDMLElements
                 Dim _objType As Type = oEDMLComp.GetType()
                 Dim _modelName As String = _objType.Name
-                If _modelName.Length > 6 Then
-                    If _modelName.Substring(0, 7) = "MilenixSB" Then
+                If _modelName.Length > 8 Then
+                    If _modelName.Substring(0, 9) = "MilenixSB" Then
                         Dim _imemberNames() As String = oEDMLComp.GetAllEDMLPropertyNames()
                         Dim _matrix As New Matrix
                         Dim _componentlist As List(Of IComponent) = oEDMLComp.GetAllComponents(_matrix)
