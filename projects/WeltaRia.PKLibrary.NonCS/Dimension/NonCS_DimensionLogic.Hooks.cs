@@ -4,12 +4,22 @@ namespace WeltaRia.PKLibrary
     /// The dimension logic's hooks and steps that a brand's WindowDimensionLogic (PK 215, 204/263)
     /// overrides and no piece of the class holds: the configurator's windowset and window events,
     /// the shapes' fills and dimension changes, the bay and bow calculations, the size syncs, the
-    /// sub-unit filters and the mull merging rules. By itself a step changes nothing; a question
+    /// sub-unit filters and the mull merging rules. By itself a step (but the fill's) changes nothing; a question
     /// hands back the plain answer its overrides start from.
     /// </summary>
     public partial class NonCS_DimensionLogic
     {
-        public virtual void BeforeWindowSetFillWindows(AWindowset windowset) { }
+        /// <summary>
+        /// Before a window set lays out its windows: its dimensions are filtered the standard way
+        /// and each unit's frame size follows its call size, as the steps log it
+        /// ("BeforeWindowSetFillWindows -> StandardWindowsetDimensionFiltering", "-> SyncCallSizeToFrameSize").
+        /// </summary>
+        public virtual void BeforeWindowSetFillWindows(AWindowset windowset)
+        {
+            StandardWindowsetDimensionFiltering(windowset);
+            foreach (AWindow window in windowset.Windows)
+                SyncCallSizeToFrameSize(window);
+        }
         public virtual void AfterWindowSetFillWindows(AWindowset windowset) { }
         public virtual void BeforeWindowSetGrowSizeChanged(AWindowset windowset) { }
         public virtual void AfterWindowSetGrowSizeChanged(AWindowset windowset) { }
