@@ -105,6 +105,26 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         [Fact]
+        public void ItsNewLocalDatabase_GetsTheSchemaUpdatesThroughAutoloaderProcess()
+        {
+            // The folder holds the blank database and AutoloaderProcess.dll; set 8, above the sets a
+            // new database records as current, has an update that adds a table.
+            foreach (string file in new[] { "BlankBraberen.sdf", "AutoloaderProcess.dll" })
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, file), Path.Combine(m_sRoot, file));
+            File.WriteAllText(Path.Combine(m_sRoot, "DBSchemaUpdater.xml"), "<DBSchemaUpdater><Database><Versions set=\"0\"><Version Number=\"1\" /></Versions>"
+                + "<Versions set=\"8\"><Version Number=\"1\"><Update>CREATE TABLE Extra (ID int)</Update></Version></Versions></Database></DBSchemaUpdater>");
+
+            new AutoloaderLib.AutoloaderLib(m_sRoot);
+
+            using (var connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(m_sRoot, "Braberen.sdf")))
+            {
+                connection.Open();
+                Assert.Equal(0L, new System.Data.SQLite.SQLiteCommand("SELECT COUNT(*) FROM Extra", connection).ExecuteScalar());
+                Assert.Equal(2L, Convert.ToInt64(new System.Data.SQLite.SQLiteCommand("SELECT CurrentVersion FROM DatabaseVersion WHERE SetNumber = 8", connection).ExecuteScalar()));
+            }
+        }
+
+        [Fact]
         public void Run_SignedIn_DownloadsTheOutOfDateFileIntoTemp_AndReportsUpdated()
         {
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");

@@ -4,16 +4,25 @@ using System.IO;
 using System.Xml;
 using ZALDETIA.AutoloaderLib;
 
-namespace ZALDETIA.ApplicationObject
+namespace ZALDETIA.Autoloader
 {
     /// <summary>
-    /// Brings one schema set of a local database up to a version: it runs, in version order, the
-    /// Update statements of each Version of that set (Database/Versions set="N", Version Number="n") from
+    /// The database update step of AutoloaderProcess.dll, which the Autoloader (008's
+    /// UpdateBraberenDB) loads from its folder and the terminal-server start (020) calls. Brings
+    /// one schema set of a local database up to a version: it runs, in version order, the Update
+    /// statements of each Version of that set (Database/Versions set="N", Version Number="n") from
     /// DBSchemaUpdater.xml, then those of DBRowsUpdater.xml when it is there, and records in
     /// DatabaseVersion the next version to apply (endingVersion + 1).
     /// </summary>
-    public class PostProcess
+    public class PostProcess : IAutoloaderProcess
     {
+        /// <summary>As the Autoloader calls it: no localization, as 020 hands none for the Autoloader.</summary>
+        public bool RunProcess(string databaseLocation, string rowsUpdaterXmlFilePath, string schemaUpdaterXmlFilePath,
+            int startingVersion, int endingVersion, int setNumber, object status)
+        {
+            return RunProcess(databaseLocation, rowsUpdaterXmlFilePath, schemaUpdaterXmlFilePath, startingVersion, endingVersion, setNumber, status, string.Empty);
+        }
+
         /// <summary>True when every statement ran; a statement that fails throws, and the database is left as it was.</summary>
         public bool RunProcess(string databaseLocation, string rowsUpdaterXmlFilePath, string schemaUpdaterXmlFilePath,
             int startingVersion, int endingVersion, int setNumber, object status, string localization)
