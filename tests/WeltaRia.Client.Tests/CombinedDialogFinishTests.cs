@@ -49,14 +49,21 @@ namespace WeltaRia.Client.Tests
                     : call.MethodName == "GetWindow" ? new Window { WrapID = 1, DataAccess = Self, ParadigmPlusAppConfig = AppConfig, LibraryObject = Library, Dimensions = new DimensionList() }
                     : call.MethodName == "GetMullWindowGroup" ? new MullWindowGroups { ID = Guid.NewGuid(), CommonDLL = new VSACommon(), WrappingDLL = new Wrapping() }
                     : call.MethodName == "get_ParadigmPlusAppConfig" ? AppConfig
+                    : call.MethodName == "GetProductLists" ? new System.Collections.Generic.List<ProductListInfo> { new ProductListInfo { ID = 3, BackendName = "Casements" } }
                     : type.IsValueType && type != typeof(void) ? Activator.CreateInstance(type)
                     : typeof(System.Collections.IList).IsAssignableFrom(type) && type.GetConstructor(Type.EmptyTypes) != null ? Activator.CreateInstance(type) : null;
-                return new ReturnMessage(value, null, 0, call.LogicalCallContext, call);
+                var args = call.Args;
+                if (call.MethodName == "LoadProductList")
+                {
+                    args[2] = new System.Collections.Generic.List<ProductListTile> { new ProductListTile { BackendName = "Casement" } };
+                    args[3] = new System.Collections.Generic.List<ProductListQuestion>();
+                }
+                return new ReturnMessage(value, args, args.Length, call.LogicalCallContext, call);
             }
         }
 
-        [Fact]
-        public void AReadOnlyLineIsNotFinishedAndTheDialogStaysOpenWithTheSessionsMessage()
+        /// <summary>The configuration 172 builds to edit a line of one window.</summary>
+        private static CombinedProductSelectionAndDECConfiguration EditConfiguration()
         {
             AWindowGroup configured = new WindowGroup { ParadigmPlusAppConfig = AppConfig, LibraryObject = Library };
             var set = new Windowset { ParentWindowGroup = configured, ParadigmPlusAppConfig = AppConfig, LibraryObject = Library, Name = "Single", DisplayName = "Single", SeriesName = "S100" };
@@ -72,7 +79,13 @@ namespace WeltaRia.Client.Tests
             var configuration = new CombinedProductSelectionAndDECConfiguration(null, line, new ConfiguratorAppObject(System.IO.Path.GetTempPath(), AppConfig, null), new clsQuotation(),
                 false, false, dataAccess, new MultiBrandDataAccess(dataAccess), "Main", null, "Edit", ManufacturerMeasurementTypes.English, 0.125f, false, false, new ConfiguratorVersionInfo(),
                 false, 1, false, false, false, true, null, null, null, null, null, null, new TormeVex.PerformanceData.ConfigurationSessionPerformanceInfo(), false, IntPtr.Zero, null, false, null, null, null);
+            return configuration;
+        }
 
+        [Fact]
+        public void AReadOnlyLineIsNotFinishedAndTheDialogStaysOpenWithTheSessionsMessage()
+        {
+            var configuration = EditConfiguration();
             using (var dialog = new CombinedProductSelectionAndDEC(configuration, ConfigurationSessionContexts.GeneralEditConfigurationFlow))
             {
                 dialog.Show();
@@ -84,6 +97,24 @@ namespace WeltaRia.Client.Tests
                 Assert.Null(dialog.FormWasAccepted);
                 Assert.Empty(configuration.OutputLineItemMasters);
             }
+        }
+
+        /// <summary>
+        /// The product list tile 172 hands its configuration reaches the session: the saved state keeps it and a restore
+        /// loads it again from the brand's lists (the configuration hid the session's selections under another type).
+        /// </summary>
+        [Fact]
+        public void TheProductListTileHandedToTheConfigurationIsKeptInTheSessionsSavedState()
+        {
+            var configuration = EditConfiguration();
+            configuration.InitialProductListSelections = BusinessLogicProductLists.LoadProductListSelections(new ProductListSelectionParameters { ProductListBackendName = "Casements",
+                ProductListTileBackendName = "Casement", ProductListTileDisplayName = "Casement", ProductListSearchText = string.Empty, SelectedAnswers = string.Empty }, configuration.AllDataAccess);
+            var session = new ConfigurationSession(configuration, ConfigurationSessionContexts.EditLine);
+
+            var restored = EditConfiguration();
+            new ConfigurationSession(restored, session.CreateStateForRestore());
+
+            Assert.Equal("Casement", restored.InitialProductListSelections.InputParameters.ProductListTileBackendName);
         }
     }
 }

@@ -427,7 +427,7 @@ namespace WeltaRia
 			// parameters give the configurator something to start from.
 			if (startingWindowGroup == null && touchQuoteParams == null)
 			{
-				ProductListSelections selectionParams;
+				BusinessLogic.ProductListSelections selectionParams;
                 
 				    if (!DECGraphic.ProductList.ProductListSelectorWindow.ShowProductList(CPSConfig, out selectionParams, ParentWindowHandle))
 				    {

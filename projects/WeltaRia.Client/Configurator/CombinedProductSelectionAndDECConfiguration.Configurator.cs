@@ -15,7 +15,6 @@ namespace WeltaRia.DECGraphic
     {
         // What the configurator hands the dialogs.
         public LineItemMasterList LinesToBuild { get; set; }
-        public ProductListSelections InitialProductListSelections { get; set; }
 
         // A change to a similar product: the groups, the search results and what failed.
         public AWindowGroup ChangeProductNomenclatureWindowGroup { get; set; }
