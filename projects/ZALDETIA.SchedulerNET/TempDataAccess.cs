@@ -98,13 +98,14 @@ namespace ZALDETIA.SchedulerNET
             m_oDA.RunExecute("SavePurchasedPartsWorkOrderLink", "@PurchasedPartID", Part.ID, "@WorkOrderNumber", Part.WorkOrderNumber);
         }
 
-        /// <summary>Saves a purchased part's changes; false when the server refused them.</summary>
+        /// <summary>Saves a purchased part's changes, with its expected dates; false when the server refused them.</summary>
         public bool UpdatePurchasedPart(string ID, string PartSequenceID, double Quantity, string Description, double Cost, int Status,
             Hashtable PartExpectedDate, double QuantityReceived, string VendorPartNumber, string Comment, string GLAccountNumber, bool IsStock,
             string VarianceReasonID, string VarianceComment, DateTime PartPromisedDate, int PurchasedPartOrder, bool Reintegrate)
         {
             return m_oDA.RunExecute("UpdatePurchasedPart", "@ID", ID, "@PartSequenceID", PartSequenceID, "@Quantity", Quantity,
-                "@Description", Description, "@Cost", Cost, "@Status", Status, "@QuantityReceived", QuantityReceived,
+                "@Description", Description, "@Cost", Cost, "@Status", Status, "@ExpectedReceiveDate", PartExpectedDate?["ExpectedReceiveDate"],
+                "@POExpectedDate", PartExpectedDate?["POExpectedDate"], "@IsOverwriteExpectedDate", PartExpectedDate?["IsOverwriteExpectedDate"], "@QuantityReceived", QuantityReceived,
                 "@VendorPartNumber", VendorPartNumber, "@Comment", Comment, "@GLAccountNumber", GLAccountNumber, "@IsStock", IsStock,
                 "@VarianceReasonID", VarianceReasonID, "@VarianceComment", VarianceComment, "@PartPromisedDate", PartPromisedDate,
                 "@PurchasedPartOrder", PurchasedPartOrder, "@Reintegrate", Reintegrate) > 0;
