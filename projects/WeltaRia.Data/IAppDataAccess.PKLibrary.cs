@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace WeltaRia.Data
 {
     /// <summary>
-    /// What the PK library's descriptions read through the application's data access, and both
+    /// What the PK library's descriptions and pricing read through the application's data access, and both
     /// LocalDataAccess and RemoteDataAccess hold.
     /// </summary>
     public partial interface IAppDataAccess
@@ -16,5 +16,8 @@ namespace WeltaRia.Data
 
         /// <summary>The manufacturer's base lead time, in days.</summary>
         int GetBaseLeadTime();
+
+        /// <summary>A dimension price table's price for the size, its rounding tried in the order roundFirst gives (the pricing scripts' DimensionalLookup).</summary>
+        float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, ref PricingReturnCodes ReturnCode, RoundFirst roundFirst, int priceBook);
     }
 }

@@ -296,7 +296,8 @@ Public MustInherit Class NonCS_Pricing
 
     ''' <summary>
     ''' The price of a dimension price table row for the glass's size, or the unit's when no glass
-    ''' is given, in the price book (the data access matches the row).
+    ''' is given, in the price book (the data access matches the row), rounding first the dimension
+    ''' RoundFirstBy names when the data access's lookup knows it (else width first, its default).
     ''' </summary>
     Protected Function DimensionalLookup(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, ByVal UseCallSize As Boolean, ByVal RoundFirstBy As RoundFirst, ByVal PriceTable As String, ByVal PriceBookID As Integer) As Single
         Dim fWidth, fHeight As Single
@@ -306,6 +307,11 @@ Public MustInherit Class NonCS_Pricing
             fWidth = SourceUnit.Width : fHeight = SourceUnit.Height
         End If
         Dim eReturnCode As PricingReturnCodes
+        Dim oAppDataAccess As WeltaRia.Data.IAppDataAccess = TryCast(DataAccess, WeltaRia.Data.IAppDataAccess)
+        Select Case RoundFirstBy
+            Case RoundFirst.Height, RoundFirst.Width, RoundFirst.HeightBothWidth, RoundFirst.WidthBothHeight
+                If oAppDataAccess IsNot Nothing Then Return oAppDataAccess.LookupPricingDim(PriceTable, "0", fWidth, fHeight, eReturnCode, RoundFirstBy, PriceBookID)
+        End Select
         Return DataAccess.LookupPricingDim(PriceTable, "0", fWidth, fHeight, eReturnCode, PriceBookID)
     End Function
 
