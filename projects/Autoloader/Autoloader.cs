@@ -243,7 +243,7 @@ namespace ZALDETIA.Autoloader
             return true;
         }
 
-        /// <summary>Unzips the downloaded PK zip files of each brand into its PK folder.</summary>
+        /// <summary>Unzips the downloaded PK zip files of each brand into its PK folder: the manual ones for a brand they were downloaded for.</summary>
         private bool UnzipPKFiles(AutoloaderStatusThreadHelper threadHelper, FileStructList pkFileList, BrandVersionList brandVersions, BrandVersionList missingBrands,
             bool patchFiles, List<int> brandsToSkip, int pkVersion, List<int> brandsProcessedByManualFiles)
         {
@@ -254,6 +254,8 @@ namespace ZALDETIA.Autoloader
                     if (brandsToSkip != null && brandsToSkip.Contains(brand.BrandID))
                         continue;
                     FileStructList files = patchFiles ? brand.PkPatchFiles : brand.PkFiles;
+                    if (brandsProcessedByManualFiles != null && brandsProcessedByManualFiles.Contains(brand.BrandID))
+                        files = patchFiles ? brand.PkManualPatchFiles : brand.PkManualFiles;
                     string destination = RootDirectory + "\\" + ConfiguratorPath + "\\pk" + pkVersion + (patchFiles ? ".patch" : string.Empty) + "\\" + brand.BrandName;
                     foreach (FileStruct file in files ?? new FileStructList())
                         if (File.Exists(TempDirectory + file.FileName))
