@@ -248,7 +248,7 @@ public class LocalDataAccessTests : IDisposable
     {
         // The editor stores a new lookup group's format as NDimensional; the lookups name that format
         // Version2, New, NewFormat (attributes) and Normalized (attribute pricing).
-        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Version_1_0_2,
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Version_1_0_3,
                 "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
                 "CREATE TABLE AttributesGroup (GroupID int, AttributesFormat int)",
                 "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
@@ -270,7 +270,7 @@ public class LocalDataAccessTests : IDisposable
     [Fact]
     public void AnAttributePriceIsTheNewestStartedRowOfThePriceBookAndSegmentAsked()
     {
-        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Schema2,
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Schema27,
                 "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
                 "CREATE TABLE ProductGroups (ID int, StartQuoteDate datetime, StopQuoteDate datetime)",
                 "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime, PriceBook int, BizSegment text, ProdGroupID int)",
@@ -287,6 +287,20 @@ public class LocalDataAccessTests : IDisposable
             Assert.Equal(50f, data.LookupPricingAttr("Color", "0", "White", "-", 0, "RETAIL"));
             Assert.Equal(999999f, data.LookupPricingAttr("Color", "0", "Black", "-"));
         }
+    }
+
+    [Fact]
+    public void AnAttributePriceOfTheSchemaBeforePriceBooksAndSegmentsIsTheNewestStartedRow()
+    {
+        // Schema2 added the effective date; the price book, segment and product group columns came later (Schema8, Schema27).
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Schema2,
+                "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+                "INSERT INTO AttrPricing VALUES (0, 'Color', 'White', '-', 10, '2000-01-01 00:00:00')",
+                "INSERT INTO AttrPricing VALUES (0, 'Color', 'White', '-', 20, '2010-01-01 00:00:00')",
+                "INSERT INTO AttrPricing VALUES (0, 'Color', 'White', '-', 30, '2999-01-01 00:00:00')");
+        using (LocalDataAccess data = Open())
+            Assert.Equal(20f, data.LookupPricingAttr("Color", "0", "White", "-"));
     }
 
     [Fact]
@@ -314,7 +328,7 @@ public class LocalDataAccessTests : IDisposable
     [Fact]
     public void TheProductFiltersOfTheContextHideTheirWindowSetsSaveThoseAnInverseFilterKeeps()
     {
-        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Version_4_1_4,
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Version107,
                 "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
                 "CREATE TABLE ProductFilters (ID int, PKClientGroupingID int, SecuritySettingName text, ConfiguratorContext int, FilterDirection int)",
                 "INSERT INTO ProductFilters VALUES (1, NULL, NULL, NULL, 0)",
