@@ -13,6 +13,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         private class InvoiceSearch : RecordingDataAccess
         {
             public List<string> Searches = new List<string>();
+            public List<InvoiceInfo> Invoices = new List<InvoiceInfo>();
 
             public override DataSet GetClients()
             {
@@ -28,7 +29,7 @@ namespace ZALDETIA.SchedulerNET.Tests
                 string ClientNumber, bool IsFax, DateTime From, DateTime To)
             {
                 Searches.Add(Status.ToString());
-                return new List<InvoiceInfo>();
+                return Invoices;
             }
         }
 
@@ -47,6 +48,25 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(new[] { "All", "Printed", "NotPrinted", "PrintedCreditInvoice", "NotPrintedCreditInvoice" }, types.Items.Cast<object>().Select(i => i.ToString()));
                 Assert.Equal("NotPrinted", types.SelectedItem.ToString());
                 Assert.Equal("NotPrinted", data.Searches.Last());
+            }
+        }
+
+        [Fact]
+        public void AnInvoiceIsSentToTheAddressOfTheMethodTheClientSetUpStores()
+        {
+            RecordingDataAccess config = RecordingDataAccess.Configured("");
+            InvoiceSearch data = new InvoiceSearch();
+            data.Initialize("", "", "", Guid.Empty, config.SchedulerConfiguration, null, "");
+            // The client set-up saves the method as its FaxEmailMethods number.
+            data.Invoices.Add(new InvoiceInfo { InvoiceNumber = "1001", InvoiceMethod = (int)TormeVex.FaxEmailMethods.Email, Email = "bills@example.com", Fax = "555-0100" });
+            data.Invoices.Add(new InvoiceInfo { InvoiceNumber = "1002", InvoiceMethod = (int)TormeVex.FaxEmailMethods.Fax, Email = "", Fax = "555-0101" });
+
+            using (formPrintInvoices form = new formPrintInvoices(null, null, null, true))
+            {
+                form.Initialize(data);
+                ListView invoices = (ListView)form.Controls.Find("lvInvoices", true)[0];
+
+                Assert.Equal(new[] { "bills@example.com", "555-0101" }, invoices.Items.Cast<ListViewItem>().Select(i => i.SubItems[1].Text));
             }
         }
     }
