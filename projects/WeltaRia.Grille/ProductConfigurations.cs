@@ -4,10 +4,6 @@ namespace WeltaRia
     public enum ProductConfigurations
     {
         Standard,
-        NotApplicable,
-        None,
-        Count,
-        Contains,
         Bay,
         Bow,
         Transom,
@@ -112,6 +108,8 @@ namespace WeltaRia
         ufNull,
         BowArgon,
         Det,
-        DetDet
+        DetDet,
+        NotApplicable,
+        None = Standard  // 021's and 140's checks of an unset configuration read None as 0
     }
 }

@@ -1,14 +1,8 @@
 namespace WeltaRia
 {
-    /// <summary>What a template (series family) entry matches a window set by.</summary>
+    /// <summary>What a template (series family) entry matches a window set by: the Type of a Templates row, as the editor (273) numbers it.</summary>
     public enum TemplateTypes
     {
-        WindowSeries,
-        ProductTypes,
-        ShapeIDs,
-        ProductConfigurationIDs,
-        BaseProductTypes,
-        SubUnitTypes,
         NotSpecified,
         Series,
         ProductType,
@@ -17,6 +11,13 @@ namespace WeltaRia
         BaseProductType,
         SubUnitType,
         SeriesFamily,
-        Product
+        Product = 14,
+        // 140's names of the types 021 names Series, ProductType, ShapeType, Configuration, BaseProductType, SubUnitType
+        WindowSeries = Series,
+        ProductTypes = ProductType,
+        ShapeIDs = Shape,
+        ProductConfigurationIDs = ProductConfiguration,
+        BaseProductTypes = BaseProductType,
+        SubUnitTypes = SubUnitType
     }
 }

@@ -290,6 +290,26 @@ public class LocalDataAccessTests : IDisposable
     }
 
     [Fact]
+    public void AWindowTemplateComboTakesTheTemplatesTheEditorStoredForItsSeriesAndProductType()
+    {
+        // The editor (273) stores a template's Type and a product type's ID by its numbering: Type 1 a series, 2 a product type; product type 3 a casement.
+        Execute("CREATE TABLE Templates (Type int, ID int, BackendName text, DisplayName text, WID int, WSID int)",
+                "INSERT INTO Templates VALUES (1, 12, 'S100', 'Series 100', NULL, 7)",
+                "INSERT INTO Templates VALUES (1, 13, 'S200', 'Series 200', NULL, 8)",
+                "INSERT INTO Templates VALUES (2, 3, 'Casement', 'Casement', 21, NULL)",
+                "INSERT INTO Templates VALUES (2, 1, 'DirectSet', 'Direct Set', 22, NULL)");
+        using (LocalDataAccess data = Open())
+        {
+            WindowTemplateCombo combo = new WindowTemplateCombo(12, ProductTypes.Casement, WindowTypes.NotSet, ProductTypes.NotSpecified, ProductConfigurations.Standard);
+            data.FillWindowTemplateCombo(combo);
+
+            Assert.Equal("S100", combo.SeriesBackendName);
+            Assert.Equal(new[] { 21 }, combo.WindowIDs);
+            Assert.Equal(new[] { 7 }, combo.WindowSetIDs);
+        }
+    }
+
+    [Fact]
     public void AnAttributePriceOfTheSchemaBeforePriceBooksAndSegmentsIsTheNewestStartedRow()
     {
         // Schema2 added the effective date; the price book, segment and product group columns came later (Schema8, Schema27).
