@@ -20,7 +20,7 @@ Partial Public Class CommonConstants
 
         Public Class ItemInformation
             Public Const Section As String = "Item Information"
-            Public Const PiecesofGlassRequired As String = "Pieces of Glass Required"
+            Public Const PiecesofGlassRequired As String = "Number of Pieces of Glass Required"
         End Class
 
         Public Class Unit
