@@ -12,5 +12,16 @@ namespace ResourceSchedulingClassLibrary
         public ContactType ContactType { get; set; }
 
         public List<DateTime> UnavailableDates { get; set; }
+
+        /// <summary>One user: the appointment form finds a group's contacts among the schedulable users (each list read on its own) by ID.</summary>
+        public override bool Equals(object obj)
+        {
+            return obj is ContactObject && ((ContactObject)obj).Id == Id;
+        }
+
+        public override int GetHashCode()
+        {
+            return Id == null ? 0 : Id.GetHashCode();
+        }
     }
 }

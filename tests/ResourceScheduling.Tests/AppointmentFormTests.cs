@@ -92,6 +92,16 @@ namespace ResourceScheduling.Tests
         }
 
         [Fact]
+        public void TheGroupsContactsReadOnTheirOwnAreTickedAmongTheSchedulableUsers()
+        {
+            form = new AppointmentForm();
+            form.Initialize(data, new ResourceSchedulingConfiguration(), null, new List<ContactObject> { ann, bob }, new List<ContactObject> { new ContactObject { Id = "B", Name = "Bob" } },
+                            Tomorrow.AddHours(10), Tomorrow.AddHours(11), new ResourceGroup(), user, false, false, false, null, null, new OnlyUsers());
+
+            Assert.Equal(new object[] { false, true }, Get<DataGridView>("dgvContacts").Rows.Cast<DataGridViewRow>().Select(r => r.Cells["chContactCheck"].Value));
+        }
+
+        [Fact]
         public void AcceptStopsAtTheFirstMissingField()
         {
             Open(null, new ResourceSchedulingConfiguration());
