@@ -31,5 +31,16 @@ namespace WeltaRia.Data
         {
             return string.Join("_", SeriesID, ProductTypeID, ShapeID, BaseProductTypeID, ProductConfigurationID);
         }
+
+        /// <summary>Units of one key share their cached NFRC groups and values.</summary>
+        public override bool Equals(object obj)
+        {
+            return obj is NFRCWindow && obj.ToString() == ToString();
+        }
+
+        public override int GetHashCode()
+        {
+            return ToString().GetHashCode();
+        }
     }
 }

@@ -3,17 +3,17 @@ using System;
 
 namespace WeltaRia
 {
-    /// <summary>A question and answer of an NFRC group: the question, the answer and its value.</summary>
+    /// <summary>A question and answer of an NFRC group: the question's group, the question and the answer.</summary>
     [Serializable]
     public class NFRCQandA2
     {
         public string Question { get; set; }
         public string Answer { get; set; }
-        public string Value { get; set; }
+        public string QuestionGroup { get; set; }
 
-        public static NFRCQandA2 Create(string question, string answer, string value)
+        public static NFRCQandA2 Create(string questionGroup, string question, string answer)
         {
-            return new NFRCQandA2 { Question = question, Answer = answer, Value = value };
+            return new NFRCQandA2 { QuestionGroup = questionGroup, Question = question, Answer = answer };
         }
     }
 }

@@ -135,6 +135,42 @@ public class LocalDataAccessTests : IDisposable
         }
     }
 
+    private class Unit : AWindow
+    {
+        public override void GrilleAppChange() { }
+        public override void GrillePatternChange() { }
+    }
+
+    [Fact]
+    public void AUnitsNFRCValuesAreReadOnceForItsSeriesAndProductKey()
+    {
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.NFRCGroups_31,
+                "CREATE TABLE NFRCValues (GroupID int, UFactor real, CR real, SHGC real, VT real, AL real, ExtraFields text, CPD text, SeriesID int, ProductTypeID int, ShapeID int, BaseProductTypeID int, ProductConfigurationID int)",
+                "INSERT INTO NFRCValues VALUES (5, 0.3, 50, 0.25, 0.5, 0.1, '', 'CPD-1', 2, NULL, NULL, NULL, NULL)",
+                "CREATE TABLE NFRCGroupsToQandA (GroupID int, QuestionGroupBackendName text, QuestionBackendName text, AnswerBackendName text)",
+                "INSERT INTO NFRCGroupsToQandA VALUES (5, 'MAIN', 'GLASS', 'LOWE')");
+        using (LocalDataAccess data = Open())
+        {
+            float uFactor, cr, shgc, vt, al;
+            string extraFields, cpd;
+            Func<AWindow> unit = () =>
+            {
+                QuestionGroup main = new QuestionGroup();
+                main.Questions.Add(new Question { BackendName = "GLASS", CurrentAnswer = new Answer { BackendName = "LOWE" } });
+                Unit window = new Unit { SeriesID = 2 };
+                window.QuestionGroups.Add(main);
+                return window;
+            };
+            Assert.True(data.GetNFRCValues(unit(), out uFactor, out cr, out shgc, out vt, out al, out extraFields, out cpd));
+            Assert.Equal(new object[] { 0.3f, 50f, "CPD-1" }, new object[] { uFactor, cr, cpd });
+            Execute("UPDATE NFRCValues SET UFactor = 0.9");
+
+            // Another unit of the same key takes the values read for the first.
+            Assert.True(data.GetNFRCValues(unit(), out uFactor, out cr, out shgc, out vt, out al, out extraFields, out cpd));
+            Assert.Equal(0.3f, uFactor);
+        }
+    }
+
     [Fact]
     public void TheLocalDataAccessReadsSQLiteFilesAndRefusesAMissingOne()
     {
