@@ -4,8 +4,16 @@ namespace TormeVex
 {
     /// <summary>A named value a part carries, e.g. ("Cut Length", 1.625).</summary>
     [Serializable]
-    public class MultilevelBomInstruction
+    public class MultilevelBomInstruction : IComparable
     {
+        /// <summary>Instructions sort by name, then value as text (of several "Product Sequence"s the highest sorts last).</summary>
+        public int CompareTo(object obj)
+        {
+            MultilevelBomInstruction other = (MultilevelBomInstruction)obj;
+            int result = string.Compare(Name, other.Name);
+            return result != 0 ? result : string.Compare(Convert.ToString(Value), Convert.ToString(other.Value));
+        }
+
         public MultilevelBomInstruction(string Name, object Value)
         {
             this.Name = Name;

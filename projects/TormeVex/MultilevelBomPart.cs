@@ -4,8 +4,14 @@ namespace TormeVex
 {
     /// <summary>A part of an assembly: its code (ID), quantity (Value), where it is stocked and its instructions.</summary>
     [Serializable]
-    public partial class MultilevelBomPart
+    public partial class MultilevelBomPart : IComparable
     {
+        /// <summary>An assembly's parts sort by their code.</summary>
+        public int CompareTo(object obj)
+        {
+            return string.Compare(ID, ((MultilevelBomPart)obj).ID);
+        }
+
         public MultilevelBomPart()
         {
             Instructions = new MultilevelBomInstructionList();

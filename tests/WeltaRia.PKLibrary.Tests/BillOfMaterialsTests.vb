@@ -70,4 +70,16 @@ Public Class BillOfMaterialsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub APartsInstructionsHashTheSameInAnyOrder()
+        Dim listed As New MultilevelBomInstructionList
+        listed.Add(New MultilevelBomInstruction("Profile", "HD-100"))
+        listed.Add(New MultilevelBomInstruction("Cut Length", 36.25))
+        Dim reversed As New MultilevelBomInstructionList
+        reversed.Add(New MultilevelBomInstruction("Cut Length", 36.25))
+        reversed.Add(New MultilevelBomInstruction("Profile", "HD-100"))
+
+        Assert.Equal(CSSharedFunctions.GetMD5Checksum(listed), CSSharedFunctions.GetMD5Checksum(reversed))
+    End Sub
+
 End Class
