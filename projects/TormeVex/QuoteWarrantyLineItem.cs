@@ -23,6 +23,16 @@ namespace TormeVex
 
         public int ID { get; set; }
 
+        /// <summary>One stored line: the warranty's save finds its stored lines among the quote's by ID alone.</summary>
+        public override bool Equals(object obj)
+        {
+            return obj is QuoteWarrantyLineItem && ((QuoteWarrantyLineItem)obj).ID == ID;
+        }
+
+        public override int GetHashCode()
+        {
+            return ID;
+        }
 
     }
 }
