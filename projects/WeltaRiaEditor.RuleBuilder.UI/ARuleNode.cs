@@ -7,8 +7,15 @@ namespace WeltaRiaEditor.RuleBuilder.UI
     /// A rule or rule group in the rule view's tree (RVPKRule is the PK tools' one): its identity,
     /// order and parent group, the columns it shows, and the view state the tree keeps.
     /// </summary>
-    public abstract class ARuleNode : IMultiSelectable
+    public abstract class ARuleNode : IMultiSelectable, System.IComparable<ARuleNode>
     {
+        /// <summary>Nodes sort as the collection reads them: by parent group, then order in it.</summary>
+        public int CompareTo(ARuleNode other)
+        {
+            int result = ParentGroupID.CompareTo(other.ParentGroupID);
+            return result != 0 ? result : Order.CompareTo(other.Order);
+        }
+
         public abstract string Name { get; set; }
         public abstract int ID { get; set; }
         public abstract int? RuleListID { get; set; }
