@@ -9,16 +9,18 @@ dlls=$(ls tests/*/bin/Debug/*.Tests.dll 2>/dev/null)
 rm -rf TestResults; mkdir -p TestResults
 # One runner process per test assembly. Mono now and then hangs while it unloads a test
 # assembly's app domain (its timer thread is aborted mid-sort) after every test has run; such a
-# run is stopped after two minutes and run once more. Xvfb runs with -noreset: without it the
-# server resets when its last client disconnects, and libgdiplus's brief DPI query before the
-# first WinForms window can leave that window's connection to land in the reset.
+# run is stopped after five minutes (ParadigmPlus's quote XML view alone spends over a minute
+# in Mono's text box, whose long lines lay out in quadratic time) and run once more. Xvfb runs
+# with -noreset: without it the server resets when its last client disconnects, and
+# libgdiplus's brief DPI query before the first WinForms window can leave that window's
+# connection to land in the reset.
 export RUNNER=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" bash -c '
 rc=0
 for d in '"$(echo $dlls)"'; do
   n=$(basename "$d" .dll)
   for try in 1 2; do
-    timeout -k 5 120 mono "$RUNNER" "$d" -nologo -noshadow -parallel none -xml "TestResults/$n.xml"
+    timeout -k 5 300 mono "$RUNNER" "$d" -nologo -noshadow -parallel none -xml "TestResults/$n.xml"
     r=$?
     if [ $r -eq 124 ] || [ $r -eq 137 ]; then echo "$n: the runner did not end; running it again"
     else break; fi
