@@ -7,7 +7,7 @@ namespace TormeVex
         /// <summary>The master the attributes are of, and the configurator that made its unit.</summary>
         public Guid LineItemMasterID { get; set; }
         public Guid ConfiguratorID { get; set; }
-        public List<AttributeDisplayRow> Rows { get; set; } = new List<AttributeDisplayRow>();
+        public List<AttributeDisplayRow> AttributeDisplayRows { get; set; } = new List<AttributeDisplayRow>();
 
         public AttributeDisplayData()
         {
@@ -30,7 +30,7 @@ namespace TormeVex
                     if (includeDefaults || !string.IsNullOrEmpty(line.ExtraFields[i]))
                         row.AttributeDisplay.Add(new AttributeDisplayRecord { DisplayName = "Extra Field " + (i + 1), AnswerName = line.ExtraFields[i] });
                 }
-                Rows.Add(row);
+                AttributeDisplayRows.Add(row);
             }
         }
 
@@ -47,7 +47,7 @@ namespace TormeVex
             ConfiguratorID = configuratorID;
             foreach (Quotation.clsLineItemMaster lineItemMaster in quote.LineItemMasters)
             {
-                Rows.AddRange(new AttributeDisplayData(lineItemMaster, configuratorID, includeHiddenAnswers, includeHiddenAnswers).Rows);
+                AttributeDisplayRows.AddRange(new AttributeDisplayData(lineItemMaster, configuratorID, includeHiddenAnswers, includeHiddenAnswers).AttributeDisplayRows);
             }
         }
 
@@ -61,8 +61,6 @@ namespace TormeVex
         {
             ModelData.FromXml(this, xml);
         }
-
-        public List<TormeVex.AttributeDisplayRow> AttributeDisplayRows { get; set; }
 
 
         /// <summary>

@@ -122,6 +122,28 @@ namespace ZALDETIA.RemoteDataAccessSQL.Tests
         }
 
         /// <summary>
+        /// A saved master's unit configuration: its attribute XML (as the save writes it) before and
+        /// after the edit gives one detail per changed answer, under the unit's number.
+        /// </summary>
+        [Fact]
+        public void ChangedMasterRecordsEachChangedUnitAttribute()
+        {
+            clsLineItemMaster master = new clsLineItemMaster { LineItemMasterID = Guid.NewGuid(), NumberForDisplay = 1 };
+            clsLineItem line = new clsLineItem { LineItemID = Guid.NewGuid(), Number = 1 };
+            line.ExtraFields[0] = "White";
+            master.LineItems.Add(line);
+            string oldXml = new AttributeDisplayData(master, Guid.Empty, false, false).GetSerialization(true);
+            line.ExtraFields[0] = "Bronze";
+            string newXml = new AttributeDisplayData(master, Guid.Empty, false, false).GetSerialization(true);
+            m_oServer.GenerateLIHistory = true;
+
+            HistoryEntry entry = m_oHistory.GenerateLineItemMasterHistory(Guid.NewGuid(), Guid.NewGuid(), master, new LineItemMasterHistory(), new LineItemMasterHistory(), null, oldXml, newXml, null, null, null)[0];
+
+            var changes = entry.HistoryEntryDetailHeaderList.SelectMany(h => h.Details.Select(d => d.FieldName + "=" + d.OldValue + ">" + d.NewValue)).ToList();
+            Assert.Equal(new[] { "Extra Field 1=White>Bronze" }, changes);
+        }
+
+        /// <summary>
         /// A saved quote's deleted line item masters: one Deleted entry for the master and one for
         /// each of its lines (which the save routes to the line history by their type), none for a
         /// line numbered below zero unless the configuration asks for them.
