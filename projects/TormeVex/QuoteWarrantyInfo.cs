@@ -21,7 +21,7 @@ namespace TormeVex
             ModelData.Fill(this, record);
         }
 
-        public List<TormeVex.QuoteWarrantyLineItem> LineItems { get; set; }
+        public List<TormeVex.QuoteWarrantyLineItem> LineItems { get; set; } = new List<TormeVex.QuoteWarrantyLineItem>();
 
         public bool ContainsData { get; set; }
 

@@ -162,7 +162,7 @@ namespace TormeVex.Quotation
         public bool RemoveOrderHolds { get; set; }
         public DateTime LastQuoteHeaderChange { get; set; }
         public SetupChargeList SetupCharges { get; set; } = new SetupChargeList();
-        public QuoteWarrantyInfo WarrantyInfo { get; set; }
+        public QuoteWarrantyInfo WarrantyInfo { get; set; } = new QuoteWarrantyInfo();
         public bool ForceReorderFromVendor { get; set; }
         public DateTime StartQuoteDate { get; set; }
         public DateTime StartOrderDate { get; set; }
