@@ -68,17 +68,17 @@ namespace TormeVex.Quotation
         public bool MaximumQtyEnabled { get; set; }
         public string PackageSeparate { get; set; }
         public string TotalSurtaxAmt { get; set; }
-        public List<TormeVex.Quotation.AppliedCustomerPromotion> AppliedCustomerPromotions { get; set; }
+        public List<TormeVex.Quotation.AppliedCustomerPromotion> AppliedCustomerPromotions { get; set; } = new List<TormeVex.Quotation.AppliedCustomerPromotion>();
         public string DealerFreightTaxable { get; set; }
         public string DealerHandlingTaxable { get; set; }
         public string DealerMiscTaxable { get; set; }
         public bool SpecialOrderApprovalSaved { get; set; }
-        public List<TormeVex.NameValue.DiscountCode> DiscountCodes { get; set; }
+        public List<TormeVex.NameValue.DiscountCode> DiscountCodes { get; set; } = new List<TormeVex.NameValue.DiscountCode>();
         public NameValue.clsNameValueVisibleList PricingModifiers { get; set; } = new NameValue.clsNameValueVisibleList();
 
         public AssemblyTypes AssemblyType { get; set; }
-        public LineItemRetentionList Retentions { get; set; }
-        public LineItemHeldItemList HeldItems { get; set; }
+        public LineItemRetentionList Retentions { get; set; } = new LineItemRetentionList();
+        public LineItemHeldItemList HeldItems { get; set; } = new LineItemHeldItemList();
         public LineItemManagedAccessoryInformationList ManagedAccessoryInformationList { get; set; }
         public SpecialOrderWorkStatuses SpecialOrderWorkStatus { get; set; }
         public SpecialOrderSchedulingTypes SpecialOrderSchedulingType { get; set; }
@@ -193,7 +193,7 @@ namespace TormeVex.Quotation
         public int ManufacturingStatus { get; set; }
         public string UnitDrawingHashCode { get; set; }
         public int UnitDrawingHashCheckDigit { get; set; }
-        public List<string> ManagedAccessoryCodeList { get; set; }
+        public List<string> ManagedAccessoryCodeList { get; set; } = new List<string>();
         public NameValue.clsNameValueVisibleList Discounts { get; set; } = new NameValue.clsNameValueVisibleList();
         public NameValue.clsNameValueVisibleList CostMods { get; set; } = new NameValue.clsNameValueVisibleList();
         public NameValue.clsNameValueVisibleList PricingModifiersCustomer { get; set; } = new NameValue.clsNameValueVisibleList();

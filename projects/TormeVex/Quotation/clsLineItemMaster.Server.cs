@@ -153,6 +153,6 @@ namespace TormeVex.Quotation
         public System.IO.MemoryStream SpecialUnitDrawing { get; set; }
         public bool SpecialUnitDrawingSet { get; set; }
         public string CustomIntegrationHashCode { get; set; }
-        public LineItemDrawingList AdditionalDrawings { get; set; }
+        public LineItemDrawingList AdditionalDrawings { get; set; } = new LineItemDrawingList();
     }
 }
