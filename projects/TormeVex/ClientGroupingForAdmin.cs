@@ -6,7 +6,7 @@ namespace TormeVex
     {
         public List<Guid> ClientIDs { get; set; } = new List<Guid>();
 
-        public List<System.Guid> ChildGroupingIDs { get; set; }
+        public List<System.Guid> ChildGroupingIDs { get; set; } = new List<System.Guid>();
 
         public Guid ClientGroupingID { get; set; }
         public string GroupBackendName { get; set; }

@@ -30,9 +30,9 @@ namespace TormeVex
                 ShipBrandDiscounts.LoadSerialization(discounts.OuterXml);
         }
 
-        public NameValue.DiscountCodeList DiscountCodes { get; set; }
+        public NameValue.DiscountCodeList DiscountCodes { get; set; } = new NameValue.DiscountCodeList();
         public NameValue.DiscountCodeList CustomerListPriceCodes { get; set; }
-        public List<TormeVex.Preferences.clsPreferences> ConfiguratorPreferences { get; set; }
+        public List<TormeVex.Preferences.clsPreferences> ConfiguratorPreferences { get; set; } = new List<TormeVex.Preferences.clsPreferences>();
         public string ShipMobilePhone { get; set; }
         public string BillMobilePhone { get; set; }
         public string BillEmail { get; set; }

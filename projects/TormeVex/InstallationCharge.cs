@@ -4,8 +4,8 @@ namespace TormeVex
 {
     public class InstallationCharge
     {
-        public List<TormeVex.InstallationRange> MaterialRanges { get; set; }
-        public List<TormeVex.InstallationRange> LaborRanges { get; set; }
+        public List<TormeVex.InstallationRange> MaterialRanges { get; set; } = new List<TormeVex.InstallationRange>();
+        public List<TormeVex.InstallationRange> LaborRanges { get; set; } = new List<TormeVex.InstallationRange>();
 
         public int ChargeID { get; set; }
         public string ChargeName { get; set; }

@@ -8,7 +8,7 @@ namespace TormeVex
         public SqlJoins RequiredJoins { get; set; }
 
         public Guid UserID { get; set; }
-        public List<TormeVex.SqlParameterInfo> SqlParameters { get; set; }
+        public List<TormeVex.SqlParameterInfo> SqlParameters { get; set; } = new List<TormeVex.SqlParameterInfo>();
         public string OrderByClause { get; set; }
 
         public int MaxNumberOfResults { get; set; }

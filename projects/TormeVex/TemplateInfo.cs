@@ -11,14 +11,14 @@ namespace TormeVex
             ModelData.FromXml(this, xml);
         }
 
-        public List<TormeVex.TemplateInfo> Options { get; set; }
+        public List<TormeVex.TemplateInfo> Options { get; set; } = new List<TormeVex.TemplateInfo>();
         /// <summary>Orders templates by the name of their quote.</summary>
         public static int CompareTemplatesByQuoteName(TemplateInfo x, TemplateInfo y)
         {
             return string.Compare(x.QuoteName, y.QuoteName, StringComparison.CurrentCulture);
         }
 
-        public Quotation.Quote Template { get; set; }
+        public Quotation.Quote Template { get; set; } = new Quotation.Quote();
         public string QuoteName { get; set; }
 
     }

@@ -4,8 +4,8 @@ namespace TormeVex
 {
     public class VersionFilterRule
     {
-        public List<System.Guid> ClientIds { get; set; }
-        public List<System.Guid> ClientGroupingIds { get; set; }
+        public List<System.Guid> ClientIds { get; set; } = new List<System.Guid>();
+        public List<System.Guid> ClientGroupingIds { get; set; } = new List<System.Guid>();
 
         public int RuleID { get; set; }
         public bool AllClients { get; set; }

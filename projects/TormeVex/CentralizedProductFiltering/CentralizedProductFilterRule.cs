@@ -4,8 +4,8 @@ namespace TormeVex.CentralizedProductFiltering
 {
     public class CentralizedProductFilterRule
     {
-        public List<System.Guid> ClientGroupingIds { get; set; }
-        public List<System.Guid> ClientIds { get; set; }
+        public List<System.Guid> ClientGroupingIds { get; set; } = new List<System.Guid>();
+        public List<System.Guid> ClientIds { get; set; } = new List<System.Guid>();
 
         /// <summary>Saved with the rule by the admin; left out of the XML (its enum names no members, which XmlSerializer cannot write).</summary>
         [System.Xml.Serialization.XmlIgnore]

@@ -17,7 +17,7 @@ namespace TormeVex.Preferences
         /// <summary>The profile's values were edited for one contact: it is saved by its groups, not by its ID.</summary>
         public bool Overridden { get; set; }
 
-        public List<PricingProfileAssociation> ProfileAssociations { get; set; }
+        public List<PricingProfileAssociation> ProfileAssociations { get; set; } = new List<PricingProfileAssociation>();
 
         public int ProfileID { get; set; }
         public string Name { get; set; }

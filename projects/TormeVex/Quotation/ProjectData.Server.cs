@@ -6,7 +6,7 @@ namespace TormeVex.Quotation
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class ProjectData
     {
-        public List<TormeVex.Quotation.ProjectAnswer> Answers { get; set; }
+        public List<TormeVex.Quotation.ProjectAnswer> Answers { get; set; } = new List<TormeVex.Quotation.ProjectAnswer>();
 
         public DateTime LastServerUpdate { get; set; }
         public byte PriceOnTable { get; set; }

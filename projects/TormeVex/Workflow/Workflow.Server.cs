@@ -6,9 +6,9 @@ namespace TormeVex
     /// <summary>The members the server data access (RemoteDataAccessSQL) fills and reads.</summary>
     public partial class Workflow
     {
-        public List<int> OrderTypes { get; set; }
-        public List<int> BusinessSegments { get; set; }
-        public List<System.Guid> Clients { get; set; }
+        public List<int> OrderTypes { get; set; } = new List<int>();
+        public List<int> BusinessSegments { get; set; } = new List<int>();
+        public List<System.Guid> Clients { get; set; } = new List<System.Guid>();
 
         public int ParentID { get; set; }
         public bool EmailSubmitter { get; set; }
