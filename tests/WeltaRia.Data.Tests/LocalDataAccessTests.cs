@@ -144,7 +144,7 @@ public class LocalDataAccessTests : IDisposable
     [Fact]
     public void AUnitsNFRCValuesAreReadOnceForItsSeriesAndProductKey()
     {
-        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.NFRCGroups_31,
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.NFRCChangesFileVersion2_69,
                 "CREATE TABLE NFRCValues (GroupID int, UFactor real, CR real, SHGC real, VT real, AL real, ExtraFields text, CPD text, SeriesID int, ProductTypeID int, ShapeID int, BaseProductTypeID int, ProductConfigurationID int)",
                 "INSERT INTO NFRCValues VALUES (5, 0.3, 50, 0.25, 0.5, 0.1, '', 'CPD-1', 2, NULL, NULL, NULL, NULL)",
                 "CREATE TABLE NFRCGroupsToQandA (GroupID int, QuestionGroupBackendName text, QuestionBackendName text, AnswerBackendName text)",
