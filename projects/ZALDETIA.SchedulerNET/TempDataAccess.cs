@@ -126,12 +126,13 @@ namespace ZALDETIA.SchedulerNET
             return m_oDA.RunQuery("GetVendorsForItem", "@ItemID", ItemID);
         }
 
-        /// <summary>The expected date of the part's deliveries, by branch.</summary>
+        /// <summary>The part's expected dates (ExpectedReceiveDate, POExpectedDate) and IsOverwriteExpectedDate, by column name, as UpdatePurchasedPart saves them.</summary>
         public Hashtable GetPartExpectedDate(string PurchasedPartID)
         {
             Hashtable dates = new Hashtable();
-            foreach (DataRow row in m_oDA.RunQuery("GetPartExpectedDate", "@PurchasedPartID", PurchasedPartID).Rows)
-                dates[Convert.ToString(row[0])] = Convert.ToDateTime(row[1]);
+            DataTable table = m_oDA.RunQuery("GetPartExpectedDate", "@PurchasedPartID", PurchasedPartID);
+            foreach (DataColumn column in table.Columns)
+                dates[column.ColumnName] = table.Rows.Count == 0 || table.Rows[0].IsNull(column) ? null : table.Rows[0][column];
             return dates;
         }
 
