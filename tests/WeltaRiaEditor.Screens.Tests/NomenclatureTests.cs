@@ -79,6 +79,8 @@ namespace WeltaRiaEditor.Screens.Tests
             dataAccess.Answers["ImportNomenclatureDataIntoDbAsync"] = System.Threading.Tasks.Task.FromResult(new ImportNomenclatureDataIntoDbOperationResult { Success = true });
             var editor = WeltaRiaEditor.Tests.EditorMemory.Editor(dataAccess);
             string zip = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid() + ".zip");
+            // The file chosen is an earlier backup: the save dialog asked to replace it.
+            System.IO.File.WriteAllText(zip, "an earlier backup");
             bool restored = false;
             foreach (bool backup in new[] { true, false })
             {

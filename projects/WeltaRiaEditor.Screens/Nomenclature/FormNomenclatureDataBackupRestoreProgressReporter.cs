@@ -107,10 +107,10 @@ namespace WeltaRiaEditor
             lstProgress.TopIndex = lstProgress.Items.Count - 1;
         }
 
-        /// <summary>One CSV file a table, its column names in the first line; an empty field stands for NULL.</summary>
+        /// <summary>One CSV file a table, its column names in the first line; an empty field stands for NULL. A file already there (the save dialog asked) is replaced.</summary>
         private void WriteZip(Dictionary<string, DataTable> tables)
         {
-            using (ZipArchive zip = ZipFile.Open(m_sPath, ZipArchiveMode.Create))
+            using (ZipArchive zip = new ZipArchive(File.Create(m_sPath), ZipArchiveMode.Create))
             {
                 foreach (KeyValuePair<string, DataTable> table in tables)
                 {
