@@ -13,6 +13,13 @@ Public Class PriceRoundingTests
     End Sub
 
     <Fact>
+    Public Sub ARuleRoundingByTheNamedDirectionUpRoundsUp()
+        ' As TaldaNix_2021's panel insert price calls it (Round(price, 0.05, RoundDirection.Up)): the bare Round takes the name's number.
+        Assert.Equal(13.55, WeltaRia.PKLibrary.TaldaNix_2021.Round(13.53, 0.05, TormeVex.GeneralMath.RoundDirection.Up), 6)
+        Assert.Equal(13.5, WeltaRia.PKLibrary.TaldaNix_2021.Round(13.53, 0.05, TormeVex.GeneralMath.RoundDirection.Down), 6)
+    End Sub
+
+    <Fact>
     Public Sub AWideBlindStopIsItsThreeSidedBoxLengthFromTheSharedFunctionsTimesTheRateRoundedUp()
         Using database As New LocalDatabase(
                 "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
