@@ -97,7 +97,7 @@ namespace TormeVex
         private static int Towards(RoundDirection direction)
         {
             string name = direction.ToString().ToLowerInvariant();
-            if (name.Contains("nearest") || name.Contains("closest"))
+            if (name.Contains("nearest") || name.Contains("closest") || name.Contains("halfup"))
                 return 0;
             if (name.Contains("up") || name.Contains("ceiling") || name.Contains("higher") || name.Contains("plusinfinity") || name.Contains("positive"))
                 return 1;

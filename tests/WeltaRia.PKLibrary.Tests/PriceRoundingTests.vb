@@ -20,6 +20,13 @@ Public Class PriceRoundingTests
     End Sub
 
     <Fact>
+    Public Sub RoundingHalfUpRoundsToTheNearestWithHalvesUp()
+        ' As TaldaNix_2021's oversized prices call it: MathHelpers.Round(price, 1, roundHalfUp).
+        Assert.Equal(12.0, SharedLibrary.MathHelpers.Round(12.2, 1, TormeVex.GeneralMath.RoundDirection.roundHalfUp), 6)
+        Assert.Equal(13.0, SharedLibrary.MathHelpers.Round(12.5, 1, TormeVex.GeneralMath.RoundDirection.roundHalfUp), 6)
+    End Sub
+
+    <Fact>
     Public Sub AWideBlindStopIsItsThreeSidedBoxLengthFromTheSharedFunctionsTimesTheRateRoundedUp()
         Using database As New LocalDatabase(
                 "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
