@@ -11,7 +11,8 @@ namespace WeltaRia
     {
         /// <summary>
         /// The value rounded to a multiple of tolerance (a tolerance of 0 or less rounds to a whole
-        /// number): up or down when the direction says so, else to the nearest, halves away from zero.
+        /// number): up or down when the direction says so, away from zero for Away and Away_From_Zero
+        /// (268's rounded cut lengths: "30.3 becomes 31"), else to the nearest, halves away from zero.
         /// </summary>
         public static double Round(double Value, double Tolerance, RoundingDirections Direction)
         {
@@ -20,9 +21,9 @@ namespace WeltaRia
             double steps = Value / Tolerance;
             string name = Direction.ToString().ToLowerInvariant();
             double rounded;
-            if (name == "up" || name == "roundup" || name == "ralwaysup" || name == "kup")
+            if (name == "up" || name == "roundup" || name == "ralwaysup" || name == "kup" || (name.StartsWith("away") && steps > 0))
                 rounded = Math.Ceiling(steps);
-            else if (name == "down")
+            else if (name == "down" || name.StartsWith("away"))
                 rounded = Math.Floor(steps);
             else if (name == "norounding")
                 return Value;

@@ -20,6 +20,13 @@ Public Class PriceRoundingTests
     End Sub
 
     <Fact>
+    Public Sub ABillsRoundingAwayFromZeroRoundsAPositiveLengthUp()
+        ' As 268's rounded cut lengths call it: an angled end's 30.3 rounds to 31 (then adds 2); a radius end's 30.1 to 30.25.
+        Assert.Equal(31.0, WeltaRia.PKLibrary.BillOfMaterials.Round(30.3, 1, RoundingDirections.Away_From_Zero), 6)
+        Assert.Equal(30.25, WeltaRia.PKLibrary.BillOfMaterials.Round(30.1, 0.25, RoundingDirections.Away_From_Zero), 6)
+    End Sub
+
+    <Fact>
     Public Sub RoundingHalfUpRoundsToTheNearestWithHalvesUp()
         ' As TaldaNix_2021's oversized prices call it: MathHelpers.Round(price, 1, roundHalfUp).
         Assert.Equal(12.0, SharedLibrary.MathHelpers.Round(12.2, 1, TormeVex.GeneralMath.RoundDirection.roundHalfUp), 6)
