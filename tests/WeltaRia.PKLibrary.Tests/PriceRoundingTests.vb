@@ -13,6 +13,27 @@ Public Class PriceRoundingTests
     End Sub
 
     <Fact>
+    Public Sub ARuleRoundingByTheNamedDirectionUpRoundsUp()
+        ' As TaldaNix_2021's panel insert price calls it (Round(price, 0.05, RoundDirection.Up)): the bare Round takes the name's number.
+        Assert.Equal(13.55, WeltaRia.PKLibrary.TaldaNix_2021.Round(13.53, 0.05, TormeVex.GeneralMath.RoundDirection.Up), 6)
+        Assert.Equal(13.5, WeltaRia.PKLibrary.TaldaNix_2021.Round(13.53, 0.05, TormeVex.GeneralMath.RoundDirection.Down), 6)
+    End Sub
+
+    <Fact>
+    Public Sub ABillsRoundingAwayFromZeroRoundsAPositiveLengthUp()
+        ' As 268's rounded cut lengths call it: an angled end's 30.3 rounds to 31 (then adds 2); a radius end's 30.1 to 30.25.
+        Assert.Equal(31.0, WeltaRia.PKLibrary.BillOfMaterials.Round(30.3, 1, RoundingDirections.Away_From_Zero), 6)
+        Assert.Equal(30.25, WeltaRia.PKLibrary.BillOfMaterials.Round(30.1, 0.25, RoundingDirections.Away_From_Zero), 6)
+    End Sub
+
+    <Fact>
+    Public Sub RoundingHalfUpRoundsToTheNearestWithHalvesUp()
+        ' As TaldaNix_2021's oversized prices call it: MathHelpers.Round(price, 1, roundHalfUp).
+        Assert.Equal(12.0, SharedLibrary.MathHelpers.Round(12.2, 1, TormeVex.GeneralMath.RoundDirection.roundHalfUp), 6)
+        Assert.Equal(13.0, SharedLibrary.MathHelpers.Round(12.5, 1, TormeVex.GeneralMath.RoundDirection.roundHalfUp), 6)
+    End Sub
+
+    <Fact>
     Public Sub AWideBlindStopIsItsThreeSidedBoxLengthFromTheSharedFunctionsTimesTheRateRoundedUp()
         Using database As New LocalDatabase(
                 "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
