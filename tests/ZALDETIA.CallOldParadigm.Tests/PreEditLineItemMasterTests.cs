@@ -94,5 +94,22 @@ namespace ZALDETIA.CallOldParadigm.Tests
             Assert.False(preEdit.OverriddenDealerPricesRemoved);
             Assert.Single(line.LineItems);
         }
+
+        [Fact]
+        public void AnOverriddenPriceOfAUnitWithAPreFinishLineIsRestoredOnCancel()
+        {
+            clsLineItem unit, service;
+            clsLineItemMaster line = Line(out unit, out service);
+            clsLineItem preFinish = new clsLineItem { Number = 3, ConfiguratorType = ConfiguratorTypes.OldParadigmPreFinishConfigurator };
+            unit.LineItems.Add(preFinish);
+
+            PreEditLineItemMaster preEdit = new PreEditLineItemMaster(line, false, true);
+            unit.DealerPrice = 180;
+            preEdit.RestoreOnCancelEdit();
+
+            Assert.Equal(250, unit.DealerPrice);
+            Assert.Equal(new[] { preFinish }, unit.LineItems);
+            Assert.Single(preEdit.ClonedOriginalLIM.LineItems[0].LineItems);
+        }
     }
 }

@@ -18,9 +18,7 @@ namespace TormeVex.Quotation
                 if (property.CanRead && property.CanWrite && property.GetIndexParameters().Length == 0)
                     property.SetValue(this, property.GetValue(copy));
             }
-            copy.ExtraFields.CopyTo(ExtraFields, 0);
             Warranties.AddRange(copy.Warranties);
-            LineItems.AddRange(copy.LineItems);
             PricingModifiersCustomer = new NameValue.clsNameValueVisibleList();
         }
 

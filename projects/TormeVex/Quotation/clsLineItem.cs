@@ -142,8 +142,9 @@ namespace TormeVex.Quotation
             {
                 clone.SerializedDrawingPrimesNative = null;
             }
-            ExtraFields.CopyTo(clone.ExtraFields, 0);
+            clone.ExtraFields = (string[])ExtraFields.Clone();
             clone.Warranties.AddRange(Warranties);
+            clone.LineItems = new List<clsLineItem>();
             foreach (clsLineItem subLine in LineItems)
             {
                 clone.LineItems.Add(subLine.SmartClone(keepLineItemIDs, keepDrawingData));
