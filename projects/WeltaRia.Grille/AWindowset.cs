@@ -12,7 +12,7 @@ namespace WeltaRia
     {
         public int WSID { get; set; }
 
-        public WindowList Windows { get; } = new WindowList();
+        public WindowList Windows { get; private set; } = new WindowList();
 
         public List<AVSAWrapping> ParentWrapping { get; } = new List<AVSAWrapping>();
 
@@ -87,7 +87,7 @@ namespace WeltaRia
 
         public virtual AWindowset Clone()
         {
-            return (AWindowset)MemberwiseClone();
+            return OwnValues((AWindowset)MemberwiseClone());
         }
 
         public AWindowGroup ParentWindowGroup { get; set; }
@@ -97,8 +97,18 @@ namespace WeltaRia
         /// <summary>A copy of the window set for another data access.</summary>
         public virtual AWindowset Clone(WeltaRia.Data.IDataAccess dataAccess)
         {
-            AWindowset copy = (AWindowset)MemberwiseClone();
+            AWindowset copy = OwnValues((AWindowset)MemberwiseClone());
             copy.DataAccess = dataAccess;
+            return copy;
+        }
+
+        /// <summary>The copy's own answers, sizes and units: a data access caches the set it read and hands out copies, which are configured on their own.</summary>
+        private AWindowset OwnValues(AWindowset copy)
+        {
+            copy.LayoutQuestions = (QuestionList)LayoutQuestions?.Clone();
+            copy.Dimensions = Dimensions?.Clone();
+            copy.TipToTipDimensions = TipToTipDimensions?.Clone();
+            copy.Windows = new WindowList(Windows);
             return copy;
         }
 

@@ -99,6 +99,23 @@ public class LocalDataAccessTests : IDisposable
     }
 
     [Fact]
+    public void AWindowSetReadAgainFromTheCacheKeepsItsOwnAnswersAndUnits()
+    {
+        using (LocalDataAccess data = Open())
+        {
+            AWindowset first = (AWindowset)data.GetWindowSet(7);
+            first.LayoutQuestions[0].SetCurrentAnswer("STACK");
+            first.Windows.Add(null);
+
+            // The cache hands out a copy, so the set configured first leaves the next one as the database gives it.
+            AWindowset second = (AWindowset)data.GetWindowSet(7);
+            Assert.Equal("SIDE", second.LayoutQuestions[0].CurrentAnswer.BackendName);
+            Assert.Empty(second.Windows);
+            Assert.Equal("STACK", first.LayoutQuestions[0].CurrentAnswer.BackendName);
+        }
+    }
+
+    [Fact]
     public void GetAllWindowsReadsTheWindowsOfTheLocalDatabaseInTheirOrder()
     {
         Execute("CREATE TABLE windows (windowid int, name text)",
