@@ -13,7 +13,7 @@ namespace TormeVex.CentralizedProductFiltering
                 return;
             foreach (XElement set in XElement.Parse(serialization).Elements("Set"))
             {
-                var ruleSet = new CentralizedProductFilterRuleSet();
+                var ruleSet = new CentralizedProductFilterRuleSet { BrandId = (int)set.Attribute("Key"), VersionNumber = (int?)set.Attribute("Version") ?? 0 };
                 ModelData.FromXml(ruleSet, set.Elements().First().ToString(SaveOptions.DisableFormatting));
                 this[(int)set.Attribute("Key")] = ruleSet;
             }

@@ -105,7 +105,7 @@ namespace TormeVex.Quotation
         }
 
         /// <summary>
-        /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields, its number lock, source line and return state as attributes (its drawing's primes in base64), a
+        /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields, its number lock, source line, return state and filter rule version as attributes (its drawing's primes in base64), a
         /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its place in its unit group, source line item, quantity, cancel state, configurator type and ID, special order flag, product and category codes, prices, modifiers, discounts, drawing and BOM
         /// too, its sub-lines nested) and nested sub-lines.
         /// </summary>
@@ -140,6 +140,7 @@ namespace TormeVex.Quotation
             master.SetAttribute("NumberLocked", XmlConvert.ToString(NumberLocked));
             master.SetAttribute("SourceLineItemMaster", SourceLineItemMaster.ToString());
             master.SetAttribute("ReturnLIM", XmlConvert.ToString((int)ReturnLIM));
+            master.SetAttribute("CentralizedProductFilterRuleVersion", XmlConvert.ToString(CentralizedProductFilterRuleVersion));
             WriteDrawing(master, SerializedDrawingPrimes);
             foreach (string drawing in DrawingFileNames)
             {
@@ -264,6 +265,8 @@ namespace TormeVex.Quotation
                 SourceLineItemMaster = new Guid(master.GetAttribute("SourceLineItemMaster"));
                 ReturnLIM = (ReturnLIMTypes)XmlConvert.ToInt32(master.GetAttribute("ReturnLIM"));
             }
+            if (master.HasAttribute("CentralizedProductFilterRuleVersion"))
+                CentralizedProductFilterRuleVersion = XmlConvert.ToInt32(master.GetAttribute("CentralizedProductFilterRuleVersion"));
             SerializedDrawingPrimes = ReadDrawing(master);
             LineItems.Clear();
             DrawingFileNames.Clear();
