@@ -7,6 +7,7 @@ using System;
 
 namespace WeltaRia
 {
+    [Serializable]
     public partial class Answer : TormeVex.ProductGroups.ProductGroupInterface, IInfoLinkEntity
     {
         public string BackendName { get; set; }

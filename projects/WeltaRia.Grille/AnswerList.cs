@@ -2,6 +2,7 @@ using System.Collections.Generic;
 
 namespace WeltaRia
 {
+    [System.Serializable]
     public partial class AnswerList : List<Answer> {
 
         /// <summary>The answer of the integer ID; null when none has it.</summary>

@@ -8,6 +8,7 @@ using TormeVex.ProductGroups;
 
 namespace WeltaRia
 {
+    [Serializable]
     public partial class Dimension : Question
     {
 

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 
 namespace WeltaRia
 {
+    [System.Serializable]
     public partial class DimensionList : List<Dimension>
     {
         /// <summary>The dimension with this back-end name in any case (as QuestionList finds a question), or null.</summary>

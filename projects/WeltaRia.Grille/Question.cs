@@ -7,6 +7,7 @@ using TormeVex;
 
 namespace WeltaRia
 {
+    [Serializable]
     public partial class Question : TormeVex.ProductGroups.ProductGroupInterface, IInfoLinkEntity
     {
         public Guid QuestionID { get; set; } = Guid.NewGuid();

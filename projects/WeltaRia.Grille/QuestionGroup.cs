@@ -7,6 +7,7 @@ using TormeVex.ProductGroups;
 
 namespace WeltaRia
 {
+    [Serializable]
     public class QuestionGroup : IInfoLinkEntity
     {
         public string BackendName { get; set; }

@@ -7,6 +7,7 @@ using System.Collections.Generic;
 
 namespace WeltaRia
 {
+    [Serializable]
     public partial class QuestionGroupList : List<QuestionGroup>
     {
         /// <summary>

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 
 namespace WeltaRia
 {
+    [Serializable]
     public partial class QuestionList : List<Question>, ICloneable
     {
         /// <summary>

@@ -3,6 +3,7 @@ using System;
 namespace WeltaRia
 {
     /// <summary>A system setting of a window set: its name and value.</summary>
+    [Serializable]
     public class SystemSetting
     {
 

@@ -1,6 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>A wrapping question group of a window.</summary>
+    [System.Serializable]
     public class WrappingQAGroup
     {
 

@@ -8,6 +8,7 @@ namespace TormeVex.ProductGroups
     /// includes (or, when IsInclude is false, excludes) and the business segments it applies to.
     /// A start or stop date of DateTime.MinValue leaves that side open.
     /// </summary>
+    [Serializable]
     public partial class clsProductGroup
     {
         public clsProductGroup()
