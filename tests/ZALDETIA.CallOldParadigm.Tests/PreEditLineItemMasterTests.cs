@@ -43,6 +43,22 @@ namespace ZALDETIA.CallOldParadigm.Tests
         }
 
         [Fact]
+        public void ALineWhoseUnitHasASubLineIsCopiedBeforeItsPricesAreRemoved()
+        {
+            clsLineItem unit, service;
+            clsLineItemMaster line = Line(out unit, out service);
+            clsLineItem subLine = new clsLineItem { Number = 1 };
+            unit.LineItems.Add(subLine);
+
+            // The copy kept for a cancel gave the unit's copy the unit's own sub-line list and added to it while reading it.
+            PreEditLineItemMaster preEdit = new PreEditLineItemMaster(line, false, false);
+            preEdit.RestoreOnCancelEdit();
+
+            Assert.Equal(new[] { subLine }, unit.LineItems);
+            Assert.Equal(250, unit.DealerPrice);
+        }
+
+        [Fact]
         public void KeptPricesStayWhileTheOtherOverrideIsRemovedAndRestored()
         {
             clsLineItem unit, service;

@@ -142,7 +142,9 @@ namespace TormeVex.Quotation
             {
                 clone.SerializedDrawingPrimesNative = null;
             }
-            ExtraFields.CopyTo(clone.ExtraFields, 0);
+            // The properties copied above hand the copy this item's own sub-line list and field array.
+            clone.LineItems = new List<clsLineItem>();
+            clone.ExtraFields = (string[])ExtraFields.Clone();
             clone.Warranties.AddRange(Warranties);
             foreach (clsLineItem subLine in LineItems)
             {
