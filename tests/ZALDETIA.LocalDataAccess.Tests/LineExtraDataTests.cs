@@ -25,5 +25,21 @@ namespace ZALDETIA.LocalDataAccess.Tests
             Assert.True(access.LoadQuote(ref loaded));
             Assert.Equal(line.LineItems[0].ExtraData, loaded.LineItemMasters[0].LineItems[0].ExtraData);
         }
+
+        [Fact]
+        public void ASavedLineKeepsItsChargesNotesAndFlags()
+        {
+            clsDataAccess access = db.Open();
+            clsQuotation quote = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.Open };
+            clsLineItemMaster line = new clsLineItemMaster(1);
+            line.LineItems.Add(new clsLineItem { Room = "Kitchen", PKNotes = "Tempered", PackingCharge = 12.5, ManufacturerFreight = 40, IsDoor = true, Installable = Installable.ModifiedInstall });
+            quote.AddLineItemMaster(line);
+            Assert.True(access.AddSmartQuote(quote, db.UserID, false, null));
+
+            clsQuotation loaded = new clsQuotation { QuotationID = quote.QuotationID };
+            Assert.True(access.LoadQuote(ref loaded));
+            clsLineItem item = loaded.LineItemMasters[0].LineItems[0];
+            Assert.Equal(new object[] { "Kitchen", "Tempered", 12.5, 40.0, true, Installable.ModifiedInstall }, new object[] { item.Room, item.PKNotes, item.PackingCharge, item.ManufacturerFreight, item.IsDoor, item.Installable });
+        }
     }
 }

@@ -106,7 +106,7 @@ namespace TormeVex.Quotation
 
         /// <summary>
         /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields, its number lock, source line, return state and filter rule version as attributes (its drawing's primes in base64), a
-        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its place in its unit group, source line item, quantity, cancel state, configurator type and ID, special order flag, product and category codes, prices, modifiers, discounts, drawing and BOM
+        /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its place in its unit group, source line item, quantity, cancel state, configurator type and ID, special order flag, product and category codes, prices, modifiers, discounts, room, limitations, notes, charges, flags, drawing and BOM
         /// too, its sub-lines nested) and nested sub-lines.
         /// </summary>
         public string GetSerialization()
@@ -188,6 +188,12 @@ namespace TormeVex.Quotation
             {
                 element.SetAttribute(name, ((NameValue.clsNameValueVisibleList)typeof(clsLineItem).GetProperty(name).GetValue(item)).GetSerialization(name.StartsWith("PricingModifiers")));
             }
+            foreach (string name in LineItemValues)
+            {
+                object value = typeof(clsLineItem).GetProperty(name).GetValue(item);
+                if (value != null)
+                    element.SetAttribute(name, value is double ? XmlConvert.ToString((double)value) : Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture));
+            }
             WriteDrawing(element, item.SerializedDrawingPrimes);
             if (!string.IsNullOrEmpty(item.BOMXML))
             {
@@ -212,6 +218,10 @@ namespace TormeVex.Quotation
         private static readonly string[] LineItemPrices = { "DealerPrice", "CustomerPrice", "ListPrice", "CustomerListPrice", "ManufacturerPrice",
             "DealerExtendedPrice", "CustomerExtendedPrice", "OriginalDealerPrice", "OriginalCustomerPrice", "OriginalListPrice",
             "OverrideDealerPrice", "OverrideCustomerPrice", "OverrideDealerDiscount" };
+
+        /// <summary>What the configurator works out for a line item beside its prices (its room, limitations, notes, charges, freight and flags), which the server's save reads.</summary>
+        private static readonly string[] LineItemValues = { "Room", "Limitations", "PKNotes", "OriginalOrderNumber", "PackingCharge", "InstallationCharge", "ServiceCharge",
+            "ManufacturerFreight", "CustomerDiscountableAmount", "SpecialOrderStatusID", "OSMCount", "Installable", "IsScreen", "IsDoor", "IsRemake", "HasPKCustomSetupCharge", "CanHaveServiceCharge" };
 
         /// <summary>The line item's price modifiers (with their override types), customer price modifiers, discounts and cost modifiers.</summary>
         private static readonly string[] LineItemMods = { "PricingModifiers", "PricingModifiersCustomer", "Discounts", "CostMods" };
@@ -329,6 +339,12 @@ namespace TormeVex.Quotation
             {
                 if (element.HasAttribute(name))
                     ((NameValue.clsNameValueVisibleList)typeof(clsLineItem).GetProperty(name).GetValue(item)).LoadSerialization(element.GetAttribute(name), name.StartsWith("PricingModifiers"));
+            }
+            foreach (string name in LineItemValues)
+            {
+                PropertyInfo value = typeof(clsLineItem).GetProperty(name);
+                if (element.HasAttribute(name))
+                    value.SetValue(item, value.PropertyType.IsEnum ? Enum.Parse(value.PropertyType, element.GetAttribute(name)) : Convert.ChangeType(element.GetAttribute(name), value.PropertyType, System.Globalization.CultureInfo.InvariantCulture));
             }
             item.SerializedDrawingPrimes = ReadDrawing(element);
             if (element.HasAttribute("BOMXML"))
