@@ -64,16 +64,29 @@ public class LocalDataAccessTests : IDisposable
     }
 
     /// <summary>Opens the brand's local database as the configurator opens each brand (InitializeSingleDataAccess).</summary>
-    private LocalDataAccess Open(ParadigmPlusAppConfig config = null)
+    private LocalDataAccess Open(ParadigmPlusAppConfig config = null, CentralizedProductFilterRuleSet rules = null)
     {
         LocalDataAccess data = new LocalDataAccess();
         data.WorkingPath = m_sDir;
         data.Initialize(m_sDatabase, null, null, string.Empty, new ClassFactory(), null, null, new ParadigmPerformanceList(),
             PKDataMethods.PKDLLDataMethod, config ?? new ParadigmPlusAppConfig(string.Empty, m_sDir), 5, new Hashtable(), DateTime.Today, DateTime.Today, false,
             null, new BrandList(), 1, ManufacturerMeasurementTypes.Imperial, ManufacturerMeasurementTypes.Imperial, string.Empty, null, null,
-            null, null, null, null, DateTime.Today, null, string.Empty, new CentralizedProductFilterRuleSet(), WebConfiguratorContext.Unknown);
+            null, null, null, null, DateTime.Today, null, string.Empty, rules ?? new CentralizedProductFilterRuleSet(), WebConfiguratorContext.Unknown);
         data.PKPath = m_sDir;
         return data;
+    }
+
+    [Fact]
+    public void ACloneKeepsTheProductFilterRulesAndTheirVersion()
+    {
+        CentralizedProductFilterRuleSet rules = new CentralizedProductFilterRuleSet { BrandId = 1, VersionNumber = 5 };
+        rules.Add(new CentralizedProductFilterRule { RuleID = 11 });
+        using (LocalDataAccess data = Open(null, rules))
+        {
+            // The clone reads the rules back from their serialization, which held the version and no rule.
+            IAppDataAccess clone = (IAppDataAccess)data.Clone();
+            Assert.Equal(5, clone.GetCentralizedProductFilterRuleVersion());
+        }
     }
 
     [Fact]
@@ -464,8 +477,9 @@ public class LocalDataAccessTests : IDisposable
     private class Pricing : AVSAPKLibrary { }
 
     /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class, the generic grille application and library.</summary>
-    private class ClassFactory : IASIClassFactory
+    private class ClassFactory : IASIClassFactory, ICloneable
     {
+        public object Clone() { return new ClassFactory(); }
         public object GetObject(string Type, string ID, string Moniker, int BrandID) { return Type == "windowset" ? new Windowset() : Type == "pklibrary" ? new Pricing() : Type == "grilleapp" ? new clsGrilleApp() : (object)null; }
         public object GetObject(string Type, string ID, int BrandID) { return null; }
         public object GetObject(string Type, int BrandID, out Exception FailedException) { FailedException = null; return null; }

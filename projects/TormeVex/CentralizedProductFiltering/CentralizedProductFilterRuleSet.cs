@@ -28,16 +28,13 @@ namespace TormeVex.CentralizedProductFiltering
             return key != null && FilterRulesHash.TryGetValue(key.ToString(), out type) ? type : FilteringTypes.NoFiltering;
         }
 
-        /// <summary>The rules as text: version, then one "key=filter type" line a rule.</summary>
+        /// <summary>The rules as XML (the XML of a list holds only its items), with the set's version and brand as attributes.</summary>
         public string GetSerialization()
         {
-            System.Text.StringBuilder text = new System.Text.StringBuilder();
-            text.Append(VersionNumber).Append('\n');
-            foreach (KeyValuePair<string, FilteringTypes> rule in FilterRulesHash)
-            {
-                text.Append(rule.Key).Append('=').Append((int)rule.Value).Append('\n');
-            }
-            return text.ToString();
+            System.Xml.Linq.XElement set = System.Xml.Linq.XElement.Parse(ModelData.ToXml(this));
+            set.SetAttributeValue("Version", VersionNumber);
+            set.SetAttributeValue("Brand", BrandId);
+            return set.ToString(System.Xml.Linq.SaveOptions.DisableFormatting);
         }
 
         public void LoadSerialization(System.Xml.XmlElement element)
@@ -47,18 +44,10 @@ namespace TormeVex.CentralizedProductFiltering
 
         public void LoadSerialization(string text)
         {
-            FilterRulesHash.Clear();
-            string[] lines = (text ?? string.Empty).Split(new[] { '\n' }, StringSplitOptions.RemoveEmptyEntries);
-            for (int i = 0; i < lines.Length; i++)
-            {
-                if (i == 0)
-                {
-                    VersionNumber = int.Parse(lines[0]);
-                    continue;
-                }
-                int equals = lines[i].LastIndexOf('=');
-                FilterRulesHash[lines[i].Substring(0, equals)] = (FilteringTypes)int.Parse(lines[i].Substring(equals + 1));
-            }
+            System.Xml.Linq.XElement set = System.Xml.Linq.XElement.Parse(text);
+            VersionNumber = (int?)set.Attribute("Version") ?? 0;
+            BrandId = (int?)set.Attribute("Brand") ?? 0;
+            ModelData.FromXml(this, text);
         }
     }
 }
