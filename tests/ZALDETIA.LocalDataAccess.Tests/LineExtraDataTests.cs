@@ -27,17 +27,18 @@ namespace ZALDETIA.LocalDataAccess.Tests
         }
 
         [Fact]
-        public void ASavedLineKeepsItsChargesNotesAndFlags()
+        public void ASavedLineKeepsItsStopTypeChargesNotesAndFlags()
         {
             clsDataAccess access = db.Open();
             clsQuotation quote = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.Open };
-            clsLineItemMaster line = new clsLineItemMaster(1);
+            clsLineItemMaster line = new clsLineItemMaster(1) { StopType = TormeVex.StopTypeEnum.Stop };
             line.LineItems.Add(new clsLineItem { Room = "Kitchen", PKNotes = "Tempered", PackingCharge = 12.5, ManufacturerFreight = 40, IsDoor = true, Installable = Installable.ModifiedInstall });
             quote.AddLineItemMaster(line);
             Assert.True(access.AddSmartQuote(quote, db.UserID, false, null));
 
             clsQuotation loaded = new clsQuotation { QuotationID = quote.QuotationID };
             Assert.True(access.LoadQuote(ref loaded));
+            Assert.Equal(TormeVex.StopTypeEnum.Stop, loaded.LineItemMasters[0].StopType);
             clsLineItem item = loaded.LineItemMasters[0].LineItems[0];
             Assert.Equal(new object[] { "Kitchen", "Tempered", 12.5, 40.0, true, Installable.ModifiedInstall }, new object[] { item.Room, item.PKNotes, item.PackingCharge, item.ManufacturerFreight, item.IsDoor, item.Installable });
         }
