@@ -27,5 +27,11 @@ namespace WeltaRia
         public string HelpDescription { get; set; }
 
         public string HelpImage { get; set; }
+
+        /// <summary>The PK library compares an option's text with back-end names ("Narrow (Mull Post)", "Standard Mull"), as it compares BackendName elsewhere.</summary>
+        public override string ToString()
+        {
+            return BackendName;
+        }
     }
 }

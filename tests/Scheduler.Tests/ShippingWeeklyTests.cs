@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using TormeVex;
@@ -48,6 +49,13 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal((int)DateTime.Today.DayOfWeek, shipment.LoadDay);
             Assert.Equal("T-48", shipment.TruckObj.Name);
             Assert.Equal(42000, shipment.TrailerCapacity);
+        }
+
+        [Fact]
+        public void TheWeeklyShipmentListsItsShippingZonesByName()
+        {
+            ComboBox zones = Find<ComboBox>(m_oWindow.OpenScreen("Shipping/Weekly Shipment"), "cbxShippingZones");
+            Assert.Equal(new[] { "North", "Lakes" }, zones.Items.Cast<object>().Select(zones.GetItemText));
         }
 
         [Fact]

@@ -168,6 +168,16 @@ namespace TorraTo.Tests
         }
 
         [Fact]
+        public void TheGroupFilterListsTheGroupsTheUserMaySeeByName()
+        {
+            m_oApp.User = new clsUser { UserID = Guid.NewGuid(), SecurityXML = "<Security><WF_Sales value=\"1\" /><WF_Shop value=\"1\" /></Security>" };
+            LoadTasksTab();
+
+            var oGroups = (ComboBox)m_oWorkflowTabs.TabPages[0].Controls.Find("cmboGroups", true).Single();
+            Assert.Equal(new[] { "All", "Sales", "Shop" }, oGroups.Items.Cast<object>().Select(oGroups.GetItemText));
+        }
+
+        [Fact]
         public void ARefreshOfTheTasksPageKeepsTheGroupsTheUserCollapsed()
         {
             Task("Order glass", 1, QuoteTaskStatuses.Activated, -2);

@@ -1,7 +1,10 @@
+Imports System.Collections
+Imports System.Data
+Imports WeltaRia
 Imports WeltaRia.PKLibrary
 Imports Xunit
 
-''' <summary>The advanced drawing's shape closing (the shared functions' CloseShape) on a drawn outline.</summary>
+''' <summary>The advanced drawing's shape closing (the shared functions' CloseShape) on a drawn outline, and the drawing's glass offsets (PK 1013).</summary>
 Public Class DrawingTests
 
     <Fact>
@@ -20,6 +23,38 @@ Public Class DrawingTests
         Assert.Equal((10.0, 0.0, 10.0, 10.0), corners(1))
         Assert.Equal((10.0, 10.0, 0.0, 10.0), corners(2))
         Assert.Equal((0.0, 10.0, 0.0, 0.0), corners(3))
+    End Sub
+
+    <Fact>
+    Public Sub AForgentCasementsGlassComesAQuarterCloserToTheNarrowMullPostBesideIt()
+        Using database As New LocalDatabase()
+            Dim group As New WindowGroup
+            Dim windowset As New Windowset With {.Name = "Casement", .DisplayName = "Casement", .ParentWindowGroup = group}
+            group.WindowSets.Add(windowset)
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            asUnit.ParentWindowset = windowset
+            asUnit.SeriesName = "Forgent Series"
+            asUnit.PropertyBag = New Hashtable
+            asUnit.Dimensions = New DimensionList
+            asUnit.DataAccess = database.Open()
+            Dim tree As New DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Casement", 0)
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            windowset.Windows.Add(unit)
+            asUnit.LeftMulls.Add(New Mull With {.MullType = MullTypes.VSAMull, .SelectedMullOption = New MullOption With {.BackendName = "Narrow (Mull Post)", .DisplayName = "Narrow Mull Post"}})
+            Dim info As New DrawingInformation With {.Parameters = New ParametricParameterList}
+            For Each name In {"Glass Head Offset", "Glass Left Side Offset", "Glass Right Side Offset", "Glass Sill Offset"}
+                info.Parameters.Add(name, 1.0F)
+            Next
+
+            Call New DrawingOverrideFunctions().OverrideGlassOffsetParameters(asUnit, info)
+
+            Assert.Equal(0.75F, info.Parameters("Glass Left Side Offset").FloatValue)
+            Assert.Equal(1.0F, info.Parameters("Glass Right Side Offset").FloatValue)
+        End Using
     End Sub
 
 End Class

@@ -8,5 +8,11 @@ namespace TormeVex.Scheduling
         public string Name { get; set; }
         public string Notes { get; set; }
 
+        /// <summary>The weekly shipment's zone list (013, 282) shows the zones by name, and 282's shipment details reads a zone's name from it.</summary>
+        public override string ToString()
+        {
+            return Name ?? string.Empty;
+        }
+
     }
 }

@@ -10,5 +10,11 @@ namespace TormeVex
         public string SecuritySetting { get; set; }
         public Color Color { get; set; }
         public string Description { get; set; }
+
+        /// <summary>The workflow task tab's group filter (078) lists the groups by name.</summary>
+        public override string ToString()
+        {
+            return Name ?? string.Empty;
+        }
     }
 }
