@@ -12,9 +12,9 @@ namespace WeltaRia
     {
         public int WSID { get; set; }
 
-        public WindowList Windows { get; } = new WindowList();
+        public WindowList Windows { get; private set; } = new WindowList();
 
-        public List<AVSAWrapping> ParentWrapping { get; } = new List<AVSAWrapping>();
+        public List<AVSAWrapping> ParentWrapping { get; private set; } = new List<AVSAWrapping>();
 
         public Guid ID { get; set; } = Guid.NewGuid();
 
@@ -87,18 +87,34 @@ namespace WeltaRia
 
         public virtual AWindowset Clone()
         {
-            return (AWindowset)MemberwiseClone();
+            return Clone(DataAccess);
         }
 
         public AWindowGroup ParentWindowGroup { get; set; }
 
         public string GroupName { get; set; }
 
-        /// <summary>A copy of the window set for another data access.</summary>
+        /// <summary>
+        /// A copy of the window set for another data access, with answers, units, mulls and commons of
+        /// its own: the data access caches a copy of a set it read and hands out copies of it, so that
+        /// no set changes another (140).
+        /// </summary>
         public virtual AWindowset Clone(WeltaRia.Data.IDataAccess dataAccess)
         {
             AWindowset copy = (AWindowset)MemberwiseClone();
             copy.DataAccess = dataAccess;
+            copy.Windows = new WindowList();
+            copy.Windows.AddRange(Windows);
+            copy.ParentWrapping = new List<AVSAWrapping>(ParentWrapping);
+            copy.ParentCommon = new List<AVSACommon>(ParentCommon);
+            copy.Dimensions = Dimensions?.Clone();
+            copy.TipToTipDimensions = TipToTipDimensions?.Clone();
+            copy.LayoutQuestions = (QuestionList)LayoutQuestions?.Clone();
+            copy.mulls = new MullList(mulls);
+            copy.LeftMulls = new MullList(LeftMulls);
+            copy.RightMulls = new MullList(RightMulls);
+            copy.TopMulls = new MullList(TopMulls);
+            copy.BottomMulls = new MullList(BottomMulls);
             return copy;
         }
 

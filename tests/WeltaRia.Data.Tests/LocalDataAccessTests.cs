@@ -99,6 +99,22 @@ public class LocalDataAccessTests : IDisposable
     }
 
     [Fact]
+    public void AWindowSetReadAgainKeepsItsOwnAnswersAndUnits()
+    {
+        using (LocalDataAccess data = Open())
+        {
+            AWindowset first = (AWindowset)data.GetWindowSet(7);
+            first.LayoutQuestions[0].CurrentAnswer = first.LayoutQuestions[0].Answers[1];
+            first.Windows.Add(new Window());
+            AWindowset second = (AWindowset)data.GetWindowSet(7);
+
+            Assert.Equal("SIDE", second.LayoutQuestions[0].CurrentAnswer.BackendName);
+            Assert.Empty(second.Windows);
+            Assert.Equal("STACK", first.LayoutQuestions[0].CurrentAnswer.BackendName);
+        }
+    }
+
+    [Fact]
     public void GetAllWindowsReadsTheWindowsOfTheLocalDatabaseInTheirOrder()
     {
         Execute("CREATE TABLE windows (windowid int, name text)",
