@@ -62,7 +62,7 @@ namespace WeltaRia
         {
         }
 
-        public SubUnitList SubUnits { get; } = new SubUnitList();
+        public SubUnitList SubUnits { get; private set; } = new SubUnitList();
 
         public int SeriesID { get; set; }
 
@@ -106,14 +106,35 @@ namespace WeltaRia
 
         public virtual object Clone()
         {
-            return MemberwiseClone();
+            return Clone(false, DataAccess);
         }
 
-        /// <summary>A copy of the window for another data access; deep is kept for the PK classes that copy more.</summary>
+        /// <summary>
+        /// A copy of the window for another data access, with answers, sizes, panes, sub-units, mulls
+        /// and results of its own: the data access caches a copy of a window it read and hands out
+        /// copies of it (140), and the PK library makes a standard unit of a copy whose sizes it
+        /// replaces (027); deep is kept for the PK classes that copy more.
+        /// </summary>
         public virtual AWindow Clone(bool deep, WeltaRia.Data.IDataAccess dataAccess)
         {
             AWindow copy = (AWindow)MemberwiseClone();
             copy.DataAccess = dataAccess;
+            copy.QuestionGroups = QuestionGroups?.Clone();
+            copy.Dimensions = Dimensions?.Clone();
+            copy.glass = new List<Glass>(glass);
+            copy.SubUnits = new SubUnitList();
+            copy.SubUnits.AddRange(SubUnits);
+            copy.LeftMulls = new MullList(LeftMulls);
+            copy.RightMulls = new MullList(RightMulls);
+            copy.TopMulls = new MullList(TopMulls);
+            copy.BottomMulls = new MullList(BottomMulls);
+            copy.LimitationErrors = new LimitationList();
+            copy.LimitationErrors.AddRange(LimitationErrors);
+            copy.MultiLevelBOM = new MultilevelBomList();
+            copy.MultiLevelBOM.AddRange(MultiLevelBOM);
+            copy.PerformanceRatingValues = new PerformanceRatingValueList();
+            foreach (PerformanceRatingValue value in PerformanceRatingValues)
+                copy.PerformanceRatingValues.Add(value);
             return copy;
         }
 

@@ -16,7 +16,8 @@ namespace WeltaRia
         /// <summary>A copy of the group with copies of its questions.</summary>
         public QuestionGroup Clone()
         {
-            QuestionGroup copy = new QuestionGroup { BackendName = BackendName };
+            QuestionGroup copy = new QuestionGroup { BackendName = BackendName, ID = ID, GroupOrder = GroupOrder, Name = Name, CurrentState = CurrentState,
+                InfoLinkURL = InfoLinkURL, InfoLinkIconURL = InfoLinkIconURL, InfoLinkToolTipMessage = InfoLinkToolTipMessage };
             foreach (Question question in Questions)
                 copy.Questions.Add(question.Clone());
             return copy;

@@ -117,4 +117,27 @@ Public Class SharedFunctionsTests
         Assert.Equal("$12.35", addOn.CurrentStringValue)
     End Sub
 
+    <Fact>
+    Public Sub AStandardUnitMadeOfASubUnitTakesItsGlassSizesAsFrameSizesAndLeavesTheSubUnitAsItWas()
+        Dim subUnit As AWindow = New Window With {.Dimensions = New DimensionList}
+        subUnit.Dimensions.Add(New Dimension With {.BackendName = "Glass Width", .Visible = True, .Value = 20})
+        subUnit.Dimensions.Add(New Dimension With {.BackendName = "Glass Height", .Visible = True, .Value = 30})
+        Dim color As New Question With {.BackendName = "COLOR"}
+        color.Answers.Add(New Answer With {.BackendName = "WHITE"})
+        color.Answers.Add(New Answer With {.BackendName = "BLACK"})
+        color.CurrentAnswer = color.Answers(0)
+        Dim colors As New QuestionGroup With {.BackendName = "COLORS", .Name = "Colors"}
+        colors.Questions.Add(color)
+        subUnit.QuestionGroups.Add(colors)
+
+        ' The standard unit is a copy of the sub-unit (GenerateWindowsetFromWindow's) whose sizes are replaced, then answered apart.
+        Dim standard As AWindow = SharedLibrary.GenerateStandardWindowFromSubUnit(subUnit)
+        standard.QuestionGroups(0).Questions(0).CurrentAnswer = color.Answers(1)
+
+        Assert.Equal(New String() {"Frame Width", "Frame Height"}, standard.Dimensions.Select(Function(d) d.BackendName).ToArray())
+        Assert.Equal(New String() {"Glass Width", "Glass Height"}, subUnit.Dimensions.Select(Function(d) d.BackendName).ToArray())
+        Assert.Equal("Colors", standard.QuestionGroups(0).Name)
+        Assert.Equal("WHITE", color.CurrentAnswer.BackendName)
+    End Sub
+
 End Class
