@@ -64,11 +64,12 @@ namespace WeltaRia
 
         public FilteringTypes FilterType { get; set; }
 
-        /// <summary>A copy of the grille application for another data access.</summary>
+        /// <summary>A copy of the grille application for another data access, with questions of its own (140 filters and answers the copy, not the PK cache's).</summary>
         public virtual AGrilleApp Clone(WeltaRia.Data.IDataAccess dataAccess)
         {
             AGrilleApp copy = (AGrilleApp)MemberwiseClone();
             copy.DataAccess = dataAccess;
+            copy.Questions = (QuestionList)Questions?.Clone();
             return copy;
         }
 

@@ -62,11 +62,15 @@ namespace WeltaRia
 
         public string BackendName { get; set; }
 
-        /// <summary>A copy of the grille pattern for another data access.</summary>
+        /// <summary>A copy of the grille pattern for another data access, with questions, bars and glass of its own (140 filters and answers the copy, not the PK cache's).</summary>
         public virtual AGrillePattern Clone(WeltaRia.Data.IDataAccess dataAccess)
         {
             AGrillePattern copy = (AGrillePattern)MemberwiseClone();
             copy.DataAccess = dataAccess;
+            copy.Questions = (QuestionList)Questions?.Clone();
+            copy.GrilleBars = new GrilleBarList();
+            copy.GrilleBars.AddRange(GrilleBars);
+            copy.glass = new List<Glass>(glass);
             return copy;
         }
 

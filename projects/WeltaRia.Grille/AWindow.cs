@@ -110,8 +110,8 @@ namespace WeltaRia
         }
 
         /// <summary>
-        /// A copy of the window for another data access, with answers, sizes, panes, sub-units, mulls
-        /// and results of its own: the data access caches a copy of a window it read and hands out
+        /// A copy of the window for another data access, with answers, sizes, grilles, panes, sub-units,
+        /// mulls and results of its own: the data access caches a copy of a window it read and hands out
         /// copies of it (140), and the PK library makes a standard unit of a copy whose sizes it
         /// replaces (027); deep is kept for the PK classes that copy more.
         /// </summary>
@@ -121,6 +121,12 @@ namespace WeltaRia
             copy.DataAccess = dataAccess;
             copy.QuestionGroups = QuestionGroups?.Clone();
             copy.Dimensions = Dimensions?.Clone();
+            copy.AllGrilleApps = new GrilleAppList();
+            copy.AllGrilleApps.AddRange(AllGrilleApps.ConvertAll(app => app.Clone(dataAccess)));
+            copy.Grilleapp = Grilleapp == null ? null : copy.GetGrilleApp(Grilleapp.GAI) ?? Grilleapp.Clone(dataAccess);
+            copy.AllGrillePatterns = new GrillePatternList();
+            copy.AllGrillePatterns.AddRange(AllGrillePatterns.ConvertAll(pattern => pattern.Clone(dataAccess)));
+            copy.Grillepattern = Grillepattern == null ? null : copy.GetGrillePattern(Grillepattern.GPI) ?? Grillepattern.Clone(dataAccess);
             copy.glass = new List<Glass>(glass);
             copy.SubUnits = new SubUnitList();
             copy.SubUnits.AddRange(SubUnits);

@@ -235,6 +235,27 @@ public class LocalDataAccessTests : IDisposable
     }
 
     [Fact]
+    public void AGrilleAppOfThePKCacheIsHandedOutAsACopyWithQuestionsOfItsOwn()
+    {
+        using (LocalDataAccess data = Open())
+        {
+            AGrilleApp cached = new clsGrilleApp { GAI = 5, DisplayName = "Colonial" };
+            cached.Questions.Add(new Question { BackendName = "Bar Color", Visible = true });
+            PKDataCache cache = new PKDataCache(PKCacheLogLevels.None);
+            cache.BrandCache.Add(data.CurrentBrandID, new PKCachedData());
+            cache.BrandCache[data.CurrentBrandID].GrilleAppCacheClass.Add(5, new GrilleAppCacheInfo(cached, typeof(clsGrilleApp).Assembly, 0, 5, data.CurrentBrandID));
+            data.PKDataCache = cache;
+
+            AGrilleApp first = Assert.IsAssignableFrom<AGrilleApp>(data.GetGrilleApp(5));
+            first.Questions[0].Visible = false;
+            AGrilleApp second = Assert.IsAssignableFrom<AGrilleApp>(data.GetGrilleApp(5));
+
+            Assert.True(second.Questions[0].Visible);
+            Assert.True(cached.Questions[0].Visible);
+        }
+    }
+
+    [Fact]
     public void ADimensionalPriceLookupWithTheDefaultRoundingTriesTheExactSizeThenRoundsTheWidthFirst()
     {
         Execute("CREATE TABLE dimpricing (pricecode text, groupid text, width real, height real, price real)",

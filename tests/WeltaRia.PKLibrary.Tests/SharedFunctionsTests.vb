@@ -129,15 +129,22 @@ Public Class SharedFunctionsTests
         Dim colors As New QuestionGroup With {.BackendName = "COLORS", .Name = "Colors"}
         colors.Questions.Add(color)
         subUnit.QuestionGroups.Add(colors)
+        Dim colonial As New clsGrilleApp With {.GAI = 5}
+        colonial.Questions.Add(New Question With {.BackendName = "Bar Color", .Visible = True})
+        subUnit.AllGrilleApps.Add(colonial)
+        subUnit.Grilleapp = colonial
 
         ' The standard unit is a copy of the sub-unit (GenerateWindowsetFromWindow's) whose sizes are replaced, then answered apart.
         Dim standard As AWindow = SharedLibrary.GenerateStandardWindowFromSubUnit(subUnit)
         standard.QuestionGroups(0).Questions(0).CurrentAnswer = color.Answers(1)
+        standard.Grilleapp.Questions(0).Visible = False
 
         Assert.Equal(New String() {"Frame Width", "Frame Height"}, standard.Dimensions.Select(Function(d) d.BackendName).ToArray())
         Assert.Equal(New String() {"Glass Width", "Glass Height"}, subUnit.Dimensions.Select(Function(d) d.BackendName).ToArray())
         Assert.Equal("Colors", standard.QuestionGroups(0).Name)
         Assert.Equal("WHITE", color.CurrentAnswer.BackendName)
+        Assert.Same(standard.GetGrilleApp(5), standard.Grilleapp)
+        Assert.True(colonial.Questions(0).Visible)
     End Sub
 
 End Class
