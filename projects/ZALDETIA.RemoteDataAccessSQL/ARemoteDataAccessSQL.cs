@@ -22,8 +22,8 @@ namespace ZALDETIA.IDataAccess
         /// <summary>The application configuration handed to Initialize (may be null).</summary>
         public clsApplicationConfiguration AppConfig { get; private set; }
 
-        /// <summary>The server-wide settings read so far, by name; shared by every data access of the process.</summary>
-        protected static GlobalSettings GlobalSettings { get; } = new GlobalSettings();
+        /// <summary>The settings of this data access's database read so far, by name (a PK vendor's client database keeps its own, 173).</summary>
+        protected GlobalSettings GlobalSettings { get; } = new GlobalSettings();
 
         /// <summary>Whether quotes are saved in the latest database schema version.</summary>
         public bool SwitchToLatestDBSchemaVersion { get; set; }
