@@ -27,5 +27,10 @@ namespace WeltaRia
 
         /// <summary>What the grille question asks.</summary>
         public GrilleQuestionType GrilleQuestionType { get; set; }
+
+        public GrilleQuestion Clone()
+        {
+            return (GrilleQuestion)MemberwiseClone();
+        }
     }
 }

@@ -16,14 +16,19 @@ namespace WeltaRia
 
         public int GroupOrder { get; set; }
 
+        /// <summary>A copy of the group with copies of its questions (140 hands each window a copy of the group it cached).</summary>
         public object Clone()
         {
-            return MemberwiseClone();
+            GrilleQuestionGroup copy = (GrilleQuestionGroup)MemberwiseClone();
+            copy.GrilleTypeQuestion = GrilleTypeQuestion?.Clone();
+            copy.GrillePatternQuestion = GrillePatternQuestion?.Clone();
+            return copy;
         }
 
-        public GrilleQuestion GrilleTypeQuestion { get; set; }
+        /// <summary>The group's two questions, made with it: 140 fills them on a new group.</summary>
+        public GrilleQuestion GrilleTypeQuestion { get; set; } = new GrilleQuestion();
 
-        public GrilleQuestion GrillePatternQuestion { get; set; }
+        public GrilleQuestion GrillePatternQuestion { get; set; } = new GrilleQuestion();
 
         /// <summary>The group's questions: its grille type and grille pattern questions.</summary>
         public List<GrilleQuestion> GrilleQuestions

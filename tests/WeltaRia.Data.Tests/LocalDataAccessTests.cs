@@ -256,6 +256,27 @@ public class LocalDataAccessTests : IDisposable
     }
 
     [Fact]
+    public void TheGrilleQuestionGroupIsReadWithItsTwoQuestionsAndEachWindowGetsACopyOfTheCachedOne()
+    {
+        Execute("CREATE TABLE GrilleQuestionGroup (GQGID int, BackendName text, DisplayName text, DefaultExpandedState bit, GQGOrder int)",
+                "INSERT INTO GrilleQuestionGroup VALUES (1, 'GRILLES', 'Grilles', 1, 3)",
+                "CREATE TABLE GrilleQuestions (GQID int, DisplayName text, BackendName text, NoneSelectedName text, DefaultVisible bit)",
+                "INSERT INTO GrilleQuestions VALUES (1, 'Grille Type', 'GRILLE TYPE', 'None', 1)",
+                "INSERT INTO GrilleQuestions VALUES (2, 'Grille Pattern', 'GRILLE PATTERN', 'None', 1)");
+        using (SQLiteConnection connection = new SQLiteConnection("Data Source=" + m_sDatabase))
+        {
+            connection.Open();
+            GrilleQuestionGroup cached = null;
+            GrilleQuestionGroup first = DataAccessStaticPublic.GetGrilleQuestionGroupFull(connection, false, DBSchemaVersions.ParadigmPlus43, false, null, ref cached);
+            first.GrilleTypeQuestion.Visible = false;
+            GrilleQuestionGroup second = DataAccessStaticPublic.GetGrilleQuestionGroupFull(connection, false, DBSchemaVersions.ParadigmPlus43, false, null, ref cached);
+
+            Assert.Equal(new[] { "Grille Type", "Grille Pattern" }, new[] { second.GrilleTypeQuestion.DisplayName, second.GrillePatternQuestion.DisplayName });
+            Assert.True(second.GrilleTypeQuestion.Visible);
+        }
+    }
+
+    [Fact]
     public void ADimensionalPriceLookupWithTheDefaultRoundingTriesTheExactSizeThenRoundsTheWidthFirst()
     {
         Execute("CREATE TABLE dimpricing (pricecode text, groupid text, width real, height real, price real)",
