@@ -8,8 +8,13 @@ namespace ZALDETIA.ApplicationConfiguration
         public int CommentRoomFieldLength { get; private set; }
         /// <summary>The image drawn behind a unit's rendering.</summary>
         public string CustomRenderBackgroundImage { get; private set; } = string.Empty;
-        /// <summary>The step between line numbers.</summary>
-        public int LineNumberSeed { get; private set; } = TormeVex.Quotation.clsQuotation.LineNumberSeed;
+        /// <summary>The step between line numbers; the quote's numbering, which 016 and the session read, takes it.</summary>
+        public int LineNumberSeed
+        {
+            get { return m_iLineNumberSeed; }
+            private set { m_iLineNumberSeed = TormeVex.Quotation.clsQuotation.LineNumberSeed = value; }
+        }
+        private int m_iLineNumberSeed = TormeVex.Quotation.clsQuotation.LineNumberSeed;
         /// <summary>Whether a copied line's minor numbers stay unique on the quote.</summary>
         public bool UniqueMinorLineNumber { get; private set; }
         public bool TouchQuoteUsesRealCatalogs { get; private set; }

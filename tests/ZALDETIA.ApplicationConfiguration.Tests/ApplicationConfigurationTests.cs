@@ -80,6 +80,22 @@ namespace ZALDETIA.ApplicationConfiguration.Tests
             Assert.Equal(2, config.GrossMarginRoundingPrecision);
         }
 
+        /// <summary>The configured step between line numbers is the one a quote numbers its new lines by (016 reads clsQuotation's).</summary>
+        [Fact]
+        public void Constructor_GivesTheLineNumberSeedToTheQuotesNumbering()
+        {
+            try
+            {
+                Load("<configuration />", "<configuration><config LineNumberSeed=\"100\" /></configuration>");
+
+                Assert.Equal(100, new TormeVex.Quotation.clsQuotation().NextLineItemNumber);
+            }
+            finally
+            {
+                TormeVex.Quotation.clsQuotation.LineNumberSeed = 10;
+            }
+        }
+
         /// <summary>The server database's connection string under the name the product's other configuration readers give it.</summary>
         [Fact]
         public void Constructor_ReadsTheServerConnectionStringAsTheOtherConfigurationsSpellIt()
