@@ -147,6 +147,33 @@ namespace WeltaRia.BusinessLogic.Tests
         }
     
 
+        /// <summary>The finished line's item carries what its unit worked out, as 172's conversion sets it: limitations, lead time, colors, charges, notes, glass count, modifiers and discounts, and a dealer price of the base price and modifiers less the discounts.</summary>
+        [Fact]
+        public void AFinishedLineItemCarriesWhatItsUnitWorkedOut()
+        {
+            var session = EditLineOfOneWindow();
+            session.WindowGroup.WindowSets[0].Windows[0].LeadTime = 12;
+            AVSACommon common = session.WindowGroup.mullWindowGroups[0].CommonDLL;
+            common.BasePrice = 200;
+            common.PricingModifiers.Add(new TormeVex.NameValue.clsNameValueVisible("Grilles", "50", true));
+            common.Discounts.Add(new TormeVex.NameValue.clsNameValueVisible("Dealer", "30", true));
+            common.CustomerPricingModifiers.Add(new TormeVex.NameValue.clsNameValueVisible("Markup", "40", true));
+            common.LineColors.Add("FF0000FF");
+            common.PackingCharge = 15;
+            common.PKNotes = "Tempered";
+            common.GlassCount = 2;
+            common.LimitationErrors.Add(new Limitations { LimitationLevel = LimitationLevels.Note, Message = "Check clearance" });
+
+            Assert.Null(session.FinishLine(FinishTypes.FinishAndExit));
+
+            clsLineItem item = Assert.Single(Assert.Single(session.Parameters.OutputLineItemMasters.Cast<clsLineItemMaster>()).LineItems);
+            Assert.Equal(new object[] { 220.0, 12, "FF0000FF", 15.0, "Tempered", "2", "1", "Markup", "Dealer" },
+                new object[] { item.DealerPrice, item.LeadTime, item.LineColors.Single(), item.PackingCharge, item.PKNotes, item.ExtraFields[9], item.ExtraFields[8],
+                    item.PricingModifiersCustomer.Single().Name, item.Discounts.Single().Name });
+            Assert.Contains("Check clearance", item.Limitations);
+            Assert.NotNull(item.SerializedDrawingPrimes);
+        }
+
         /// <summary>Build more (172's NewQuickProject): the unchanged edited line is finished, then a copy of it for each line asked for, with its quantity and room.</summary>
         [Fact]
         public void BuildMoreMakesACopyOfTheEditedLineForEachLineAskedFor()

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using TormeVex;
+using TormeVex.NameValue;
 using TormeVex.Quotation;
 using WeltaRia.WebServicesCommon;
 using ZALDETIA.ApplicationConfiguration;
@@ -199,16 +200,59 @@ namespace WeltaRia.BusinessLogic
             AVSACommon common = group.CommonDLL;
             if (common != null)
             {
-                // The unit's common describes and prices it first, as 172's new line runs it.
+                // The unit is drawn, described and priced first, as 172's new line runs it.
+                group.WrappingDLL?.DrawMe();
+                common.DrawMe();
                 common.GenerateDescriptions();
                 common.Pricing();
+                item.SerializedDrawingPrimes = ConvertPrimeToStream(group.GetPrimeContainers());
                 item.Description = common.ShortDescription ?? string.Empty;
+                item.Limitations = Limitations.GetSerialization(group.CalcAllLimitations(true));
+                item.LeadTime = group.LeadTime;
+                item.PurchasingLeadTime = group.PurchasingLeadTime;
                 item.ProductCode = common.ProductCode ?? string.Empty;
                 item.CategoryCode = common.CategoryCode;
+                item.LineColors = common.LineColors.Cast<string>().ToList();
+                item.PackingCharge = common.PackingCharge;
                 item.SpecialOrderUnit = common.CustomProcess;
-                item.DealerPrice = common.PricingModifiers.Cast<TormeVex.NameValue.clsNameValueVisible>().Sum(m => (float)m.ValueD);
+                item.SpecialOrderStatusID = common.SpecialOrderStatusID;
+                item.PKNotes = common.PKNotes;
+                item.Installable = common.Installable;
+                item.OSMCount = common.OSMCount;
+                item.InstallationCharge = common.InstallationCharge;
+                item.Canceled = common.Cancelled;
+                item.CanHaveServiceCharge = common.CanHaveServiceCharge;
+                item.ServiceCharge = common.ServiceCharge;
+                // Glass count and window count travel in extra-field slots 9 and 8, as 172 puts them.
+                item.ExtraFields[9] = common.GlassCount.ToString();
+                item.ExtraFields[8] = common.Windows.Count.ToString();
+                foreach (clsNameValueVisible modifier in common.PricingModifiers)
+                {
+                    item.PricingModifiers.Add(new clsNameValueVisible(modifier.Name, modifier.Value, modifier.Visible));
+                }
+                foreach (clsNameValueVisible modifier in common.CustomerPricingModifiers)
+                {
+                    item.PricingModifiersCustomer.Add(new clsNameValueVisible(modifier.Name, modifier.Value, modifier.Visible));
+                }
+                item.CustomerDiscountableAmount = common.CustomerDiscountableAmountMods.Cast<clsNameValueVisible>().Sum(m => (float)m.ValueD);
+                foreach (clsNameValueVisible discount in common.Discounts)
+                {
+                    item.Discounts.Add(new clsNameValueVisible(discount.Name, discount.Value, discount.Visible));
+                }
+                item.ManufacturerFreight = common.ManufacturerFreight;
+                // The dealer price as 172's CalculatePrice works it: the base price and the price modifiers, less the discounts.
+                item.DealerPrice = common.BasePrice + item.PricingModifiers.Sum(m => (float)m.ValueD) - item.Discounts.Sum(d => (float)d.ValueD);
             }
             return item;
+        }
+
+        /// <summary>The drawing's prime containers in their serialized form, as the renderer's prime converter writes them.</summary>
+        private static System.IO.MemoryStream ConvertPrimeToStream(System.Collections.ArrayList primes)
+        {
+            var stream = new System.IO.MemoryStream();
+            new System.Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(stream, primes);
+            stream.Position = 0;
+            return stream;
         }
 
         private static void KeepOverriddenPrices(clsLineItem oldItem, clsLineItem item, bool keepOverrideDealerPricing, bool keepOverrideCustomerPricing)
