@@ -101,7 +101,7 @@ namespace WeltaRia.PKTestHarness
                 }
                 else if (mdbType == BrandDatabaseType.SQLLITE)
                 {
-                    sDbPath = Path.Combine(GetPPlusMDBPath(), "paradigmplus.db3");
+                    sDbPath = Path.Combine(GetPPlusMDBPath(), "ParadigmPlus.db3");
                 }
             }
             
