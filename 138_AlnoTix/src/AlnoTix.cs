@@ -14,7 +14,7 @@ namespace AlnoTix
         /// Path follows the current working folder at construction time, not the executable's
         /// folder.
         /// </summary>
-        private string sSDFPath = System.Environment.CurrentDirectory + (@"\braberen.sdf");
+        private string sSDFPath = System.Environment.CurrentDirectory + (@"\Braberen.sdf");
         public DataTable QueryLocalData(string sQuery)
         {
             DataTable dt = new DataTable();

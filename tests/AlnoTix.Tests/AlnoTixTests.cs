@@ -31,7 +31,7 @@ namespace AlnoTix.Tests
         [Fact]
         public void QueryLocalData_ReadsTheBraberenDatabaseInTheCurrentFolder()
         {
-            using (var c = new SQLiteConnection("Data Source=" + Path.Combine(folder, "braberen.sdf")))
+            using (var c = new SQLiteConnection("Data Source=" + Path.Combine(folder, "Braberen.sdf")))
             {
                 c.Open();
                 using (var cmd = new SQLiteCommand("CREATE TABLE Dealer (Id INTEGER, Name TEXT); INSERT INTO Dealer VALUES (1, 'North'), (2, 'South');", c))
