@@ -135,6 +135,19 @@ namespace ZALDETIA.ApplicationObject.Tests
         }
 
         [Fact]
+        public void AProfilesReportingAccessDatabaseGoesOnceItsSQLiteOneIsThere()
+        {
+            clsApplicationObject appObject = Login(new DateTime(2026, 12, 1, 10, 0, 0), @"\Data\Parts.mdb");
+            // The autoloader's names for the reporting databases (AutoloaderLib's REPORTING_DB and REPORTING_SQLITE_DB).
+            File.WriteAllText(Path.Combine(m_sProfile, "Reporting.db3"), string.Empty);
+            File.WriteAllText(Path.Combine(m_sProfile, "Reporting.mdb"), string.Empty);
+
+            Assert.True(Run(appObject));
+            Assert.False(ProfileHas(@"\Reporting.mdb"));
+            Assert.True(ProfileHas(@"\Reporting.db3"));
+        }
+
+        [Fact]
         public void AnOldCatalogIsCopiedEvenWhenAFolderBeforePP1StartsWithPK()
         {
             Login(new DateTime(2026, 12, 1, 10, 0, 0), @"\PKTools\Configurators\PP\PP1\PK10\ParadigmPlus.mdb");

@@ -362,9 +362,9 @@ namespace ZALDETIA.ApplicationObject
             string UserProfileBrabeRenMDB = UserProfileDirectory + BRABEREN_DB_ACCESS;
 
             // When both reporting stores exist, the .mdb is removed so that only the .db3 remains.
-            if (File.Exists(UserProfileDirectory + "\\reporting.db3") && File.Exists(UserProfileDirectory + "\\reporting.mdb"))
+            if (File.Exists(UserProfileDirectory + "\\Reporting.db3") && File.Exists(UserProfileDirectory + "\\Reporting.mdb"))
             {
-                File.Delete(UserProfileDirectory + "\\reporting.mdb");
+                File.Delete(UserProfileDirectory + "\\Reporting.mdb");
             }
 
             // Preferences must point at the profile folder before they are loaded, or the user
