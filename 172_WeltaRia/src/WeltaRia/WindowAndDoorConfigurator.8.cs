@@ -537,10 +537,10 @@ namespace WeltaRia
                     case LocalDataAccessTypes.OLEDB:
                         // A .sdf Braberen file is preferred when both exist; otherwise the .mdb
                         // path is used even if that file is absent.
-                        if (File.Exists(Path.Combine(dbSharedDir, "braberen.sdf")))
-                            rdbcCPP = Path.Combine(dbSharedDir, "braberen.sdf");
+                        if (File.Exists(Path.Combine(dbSharedDir, "Braberen.sdf")))
+                            rdbcCPP = Path.Combine(dbSharedDir, "Braberen.sdf");
                         else
-                            rdbcCPP = Path.Combine(dbSharedDir, "braberen.mdb");
+                            rdbcCPP = Path.Combine(dbSharedDir, "Braberen.mdb");
                         var dir = pkDirShared;
                         // The main database folder carries the main brand's version suffix when
                         // versioned.

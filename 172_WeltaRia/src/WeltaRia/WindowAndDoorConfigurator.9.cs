@@ -864,7 +864,7 @@ namespace WeltaRia
                 }
                 else if (databaseType == BrandDatabaseType.SQLite)
                 {
-                    brand.LocalDatabaseLocation = sPKMDBPath + brandBackendFolder  + @"\paradigmplus.db3";
+                    brand.LocalDatabaseLocation = sPKMDBPath + brandBackendFolder  + @"\ParadigmPlus.db3";
                 }
             }
         }
