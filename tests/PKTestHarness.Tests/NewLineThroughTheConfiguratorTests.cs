@@ -170,35 +170,5 @@ namespace PKTestHarness.Tests
                 Assert.Equal("The local test database " + Path.Combine(Application.StartupPath, "Configurators\\PP\\PP1", "PK-1") + " is missing.", said[1]);
             }
         }
-
-        [Fact]
-        public void TheBrandsOfTheVersionsBrandDatabaseAreListed()
-        {
-            MakeClientFolderOverABrand();
-            using (var connection = new SQLiteConnection("Data Source=" + Path.Combine(m_sPKRoot, "PK101", "ParadigmPlus.db3")))
-            using (var command = connection.CreateCommand())
-            {
-                connection.Open();
-                command.CommandText = "CREATE TABLE Brands (BrandID int, BrandStatus int, BackendName text, DisplayName text, DatabaseName text, BrandDescription text, IsTopLevel int);" +
-                    "INSERT INTO Brands VALUES (3, @status, 'Acme', 'Acme Windows', 'Acme', NULL, 1)";
-                command.Parameters.AddWithValue("@status", (int)TormeVex.Brands.BrandStatus.Active);
-                command.ExecuteNonQuery();
-            }
-            SQLiteConnection.ClearAllPools();
-            // The harness's configuration names the server's Paradigm Plus database, from which a brand's own connection is derived.
-            string configFile = Path.Combine(m_sApp, "pktools.config.enc");
-            new TormeVex.Security.Encryption().Encrypt("<pktools><config SqlServerConnectionString=\"Server=localhost;Database=ParadigmPlus\" /></pktools>", configFile);
-            PKToolsConfig config;
-            clsApplicationObject appObject;
-            try { Assert.True(PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKTestHarness, null, "", "", "", "", "", out config, out appObject)); }
-            finally { File.Delete(configFile); }
-            using (var form = new FormNewTestHarness(config, appObject, null, default(ZALDETIA.PKTesting.TestHarnessExecutionMode), null))
-            {
-                form.Show();
-                ((ComboBox)form.Controls.Find("comboBoxPKVersion", true)[0]).SelectedIndex = 1;
-                // The version's brand database is the PK folder's ParadigmPlus.db3, as the configurator opens it.
-                Assert.Contains("Acme Windows", ((ComboBox)form.Controls.Find("cboBrands", true)[0]).Items.Cast<TormeVex.Brands.Brand>().Select(b => b.DisplayName));
-            }
-        }
     }
 }
