@@ -205,7 +205,7 @@ namespace WeltaRia.BusinessLogic
                 common.DrawMe();
                 common.GenerateDescriptions();
                 common.Pricing();
-                item.SerializedDrawingPrimes = ConvertPrimeToStream(group.GetPrimeContainers());
+                item.SerializedDrawingPrimes = new ZALDETIA.Controls.RenderControl.PrimeConverter().ConvertPrimeToStream(group.GetPrimeContainers());
                 item.Description = common.ShortDescription ?? string.Empty;
                 item.Limitations = Limitations.GetSerialization(group.CalcAllLimitations(true));
                 item.LeadTime = group.LeadTime;
@@ -244,15 +244,6 @@ namespace WeltaRia.BusinessLogic
                 item.DealerPrice = common.BasePrice + item.PricingModifiers.Sum(m => (float)m.ValueD) - item.Discounts.Sum(d => (float)d.ValueD);
             }
             return item;
-        }
-
-        /// <summary>The drawing's prime containers in their serialized form, as the renderer's prime converter writes them.</summary>
-        private static System.IO.MemoryStream ConvertPrimeToStream(System.Collections.ArrayList primes)
-        {
-            var stream = new System.IO.MemoryStream();
-            new System.Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(stream, primes);
-            stream.Position = 0;
-            return stream;
         }
 
         private static void KeepOverriddenPrices(clsLineItem oldItem, clsLineItem item, bool keepOverrideDealerPricing, bool keepOverrideCustomerPricing)
