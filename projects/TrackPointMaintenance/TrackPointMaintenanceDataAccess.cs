@@ -123,6 +123,9 @@ namespace TrackPointMaintenance
                 foreach (string table in tables)
                     Update(ds.Tables[prefix + table], table, connection, transaction, DataViewRowState.Added | DataViewRowState.ModifiedCurrent);
                 transaction.Commit();
+                // Rows count as saved once committed: a rolled-back save leaves them all pending for the next export.
+                foreach (string table in tables)
+                    ds.Tables[prefix + table].AcceptChanges();
             }
             catch
             {
@@ -138,7 +141,7 @@ namespace TrackPointMaintenance
                 return;
             SqlCommand select = new SqlCommand("SELECT * FROM " + name, connection, transaction);
             SetCommandTimeOut(ref select);
-            SqlDataAdapter adapter = new SqlDataAdapter(select);
+            SqlDataAdapter adapter = new SqlDataAdapter(select) { AcceptChangesDuringUpdate = false };
             SqlCommandBuilder builder = new SqlCommandBuilder(adapter);
             adapter.InsertCommand = builder.GetInsertCommand();
             adapter.UpdateCommand = builder.GetUpdateCommand();
