@@ -8,7 +8,9 @@ namespace WeltaRiaEditor.Data
     /// <summary>
     /// The rule builder's mull option column, NFRC settings and lookup table notes, over the
     /// pieces' own readers (GetAllMullOptions, GetNotesForLookupTable, the configurator settings)
-    /// and PKToolsDataAccess.
+    /// and PKToolsDataAccess; an attribute group's notes (AttributesGroup's TableNotes, where
+    /// GetNotesForLookupTable reads a drawing parameter group's: no query names the notes of the
+    /// other pricing group tables, which stay unimplemented as the lookup notes' other types do).
     /// </summary>
     public partial class EditorRemoteDataAccess
     {
@@ -138,5 +140,31 @@ namespace WeltaRiaEditor.Data
         }
 
         private const string NFRCConfigurationSetting = "NFRCConfiguration";
+
+        public string GetNotesForAttributeGroup(PricingType tableType, int groupID)
+        {
+            return Convert.ToString(ExecuteAttributeGroupNotes(tableType, "select TableNotes from AttributesGroup where GroupID = @GroupID", groupID, null, cmd => cmd.ExecuteScalar()));
+        }
+
+        public void SaveNotesForAttributeGroup(PricingType tableType, int groupID, string updatedTableNotes)
+        {
+            ExecuteAttributeGroupNotes(tableType, "update AttributesGroup set TableNotes = @Notes where GroupID = @GroupID", groupID, updatedTableNotes, cmd => cmd.ExecuteNonQuery());
+        }
+
+        private object ExecuteAttributeGroupNotes(PricingType tableType, string sqlQuery, int groupID, string notes, Func<SqlCommand, object> execute)
+        {
+            if (tableType != PricingType.Attribute)
+                throw new NotImplementedException();
+            using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
+            {
+                conn.Open();
+                using (SqlCommand cmd = new SqlCommand(sqlQuery, conn))
+                {
+                    cmd.Parameters.AddWithValue("@GroupID", groupID);
+                    cmd.Parameters.AddWithValue("@Notes", (object)notes ?? DBNull.Value);
+                    return execute(cmd);
+                }
+            }
+        }
     }
 }

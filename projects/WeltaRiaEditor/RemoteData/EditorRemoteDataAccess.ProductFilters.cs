@@ -8,7 +8,9 @@ namespace WeltaRiaEditor.Data
     /// <summary>
     /// The product filters over the ProductFilters columns the configurator's data access reads
     /// (ID, PKClientGroupingID, SecuritySettingName, ConfiguratorContext, FilterDirection), with
-    /// the filter's Name (a column the callers' words name; no query in the tree shows it).
+    /// the filter's Name (a column the callers' words name; no query in the tree shows it); the
+    /// security settings a filter may name are the Braberen database's SecuritySettings (as 173's
+    /// data access lists them).
     /// </summary>
     public partial class EditorRemoteDataAccess
     {
@@ -71,6 +73,24 @@ namespace WeltaRiaEditor.Data
                     cmd.ExecuteNonQuery();
                 }
             }
+        }
+
+        /// <summary>The security settings' names, by name; none without a Braberen connection.</summary>
+        public List<string> GetAllSecuritySettings()
+        {
+            var names = new List<string>();
+            using (var conn = (SqlConnection)CreateBrabeRenConnection())
+            {
+                if (conn == null)
+                    return names;
+                using (SqlCommand cmd = new SqlCommand("SELECT Name FROM SecuritySettings ORDER BY Name", conn))
+                using (SqlDataReader reader = cmd.ExecuteReader())
+                {
+                    while (reader.Read())
+                        names.Add(reader.GetString(0));
+                }
+            }
+            return names;
         }
     }
 }

@@ -49,16 +49,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public void AddEditGrilleApp(GrilleAppRecord grilleApp)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void AddEditGrillePatternRecord(GrillePatternRecord grillePatternRecord)
-        {
-            throw new NotImplementedException();
-        }
-
         public bool AddEditLimitation(Limitation oLimitation)
         {
             throw new NotImplementedException();
@@ -80,11 +70,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public bool AddGrillePatternToWindow(GenericIDToIDList lGrillePatternToWindow)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void AddGrilleQuestionGroup()
         {
             throw new NotImplementedException();
         }
@@ -134,27 +119,12 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public void DeleteAndAddGrilleQuestion()
-        {
-            throw new NotImplementedException();
-        }
-
         public void DeleteClientDiscount(Guid ClientID, Guid DiscountID)
         {
             throw new NotImplementedException();
         }
 
         public void DeleteDoorModel(int doorModelID)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void DeleteGrilleApp(int grilleAppID)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void DeleteGrillePatternAndRelations(int grillePatternID)
         {
             throw new NotImplementedException();
         }
@@ -244,21 +214,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public void EditGrilleQuestion(GrilleQuestionClass grilleQuestion)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void EditGrilleQuestionGroup(GrilleQuestionGroup grilleQuestionGroup)
-        {
-            throw new NotImplementedException();
-        }
-
-        public SqlDataAdapter GetAllCustomInclusions()
-        {
-            throw new NotImplementedException();
-        }
-
         public List<DoorModel> GetAllDoorModels()
         {
             throw new NotImplementedException();
@@ -274,27 +229,12 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<GrilleAppRecord> GetAllGrilleAppsRecords()
-        {
-            throw new NotImplementedException();
-        }
-
         public GenericIDToIDList GetAllGrillePatternToWindows()
         {
             throw new NotImplementedException();
         }
 
         public GrillePatternStructList GetAllGrillePatterns()
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<GrillePatternRecord> GetAllGrillePatternsRecords()
-        {
-            throw new NotImplementedException();
-        }
-
-        public SqlDataAdapter GetAllInclusions()
         {
             throw new NotImplementedException();
         }
@@ -330,21 +270,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public List<ProductList> GetAllProductLists()
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<string> GetAllSecuritySettings()
-        {
-            throw new NotImplementedException();
-        }
-
-        public WindowSetList GetAllWindowSets(bool IgnoreInactiveTemplates)
-        {
-            throw new NotImplementedException();
-        }
-
-        public WindowList GetAllWindows(bool IgnoreInactiveTemplates)
         {
             throw new NotImplementedException();
         }
@@ -409,22 +334,7 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public FullWindowSet GetFullWindowSet(int WindowSetID)
-        {
-            throw new NotImplementedException();
-        }
-
         public List<FullWindowSet> GetFullWindowSets(bool includeTemplates)
-        {
-            throw new NotImplementedException();
-        }
-
-        public List<GrilleQuestionClass> GetGrilleQuestion()
-        {
-            throw new NotImplementedException();
-        }
-
-        public GrilleQuestionGroup GetGrilleQuestionGroup()
         {
             throw new NotImplementedException();
         }
@@ -485,11 +395,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public DataTable GetNFRCValues(int NFRCGroupID)
-        {
-            throw new NotImplementedException();
-        }
-
-        public string GetNotesForAttributeGroup(PricingType tableType, int groupID)
         {
             throw new NotImplementedException();
         }
@@ -574,11 +479,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public WindowSetList GetWindowsetsInTreeOrder()
-        {
-            throw new NotImplementedException();
-        }
-
         public WindowSetList GetWindowsetsInTreeOrderIncludeOrphanedAndRootLevelWS()
         {
             throw new NotImplementedException();
@@ -639,11 +539,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public void SaveFullWindowSet(FullWindowSet WSet)
-        {
-            throw new NotImplementedException();
-        }
-
         public bool SaveFullWindowSetList(List<FullWindowSet> WSetList)
         {
             throw new NotImplementedException();
@@ -690,11 +585,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public bool SaveNFRCValues(DataTable NFRCValues)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void SaveNotesForAttributeGroup(PricingType tableType, int groupID, string updatedTableNotes)
         {
             throw new NotImplementedException();
         }
