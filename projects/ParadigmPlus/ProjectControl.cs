@@ -31,6 +31,8 @@ namespace WeltaRia.ClientApplication
             ContextMenuStrip.Opening += (sender, e) => e.Cancel = SelectedNode == null;
             BeforeLabelEdit += (sender, e) => e.CancelEdit = e.Node.Parent != null;
             AfterLabelEdit += ProjectControl_AfterLabelEdit;
+            // A right click leaves the selection where it was: the node clicked is selected, so the menu acts on its quote.
+            NodeMouseClick += (sender, e) => { if (e.Button == MouseButtons.Right) SelectedNode = e.Node; };
             // A quote's node opens the quote in Form1's quote tabs.
             NodeMouseDoubleClick += (sender, e) => { if (e.Node.Tag is Guid) MainForm.Current_OpenQuote((Guid)e.Node.Tag, false, null, true, true, false, false, false, string.Empty, false); };
         }
