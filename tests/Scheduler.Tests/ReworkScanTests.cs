@@ -61,5 +61,18 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.True(parts.Rows[1].Selected);
             }
         }
+
+        [Fact]
+        public void AClickOnTheAssemblySequencesGivesTheScannerItsInputBack()
+        {
+            using (FormReworkOrder rework = (FormReworkOrder)m_oWindow.OpenScreen("Bar Coding/Rework"))
+            {
+                DataGridView sequences = Find<Control>(rework, "ctlWOAssemblySeq").Controls[0].Controls.OfType<DataGridView>().Single();
+                sequences.Focus();
+                Assert.True(sequences.Focused);
+                typeof(Control).GetMethod("OnClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(sequences, new object[] { System.EventArgs.Empty });
+                Assert.True(Find<TextBox>(rework, "txtInput").Focused);
+            }
+        }
     }
 }

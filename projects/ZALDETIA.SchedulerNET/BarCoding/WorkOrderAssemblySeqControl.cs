@@ -12,7 +12,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
     /// The assembly sequences of one assembly of a work order (no part holds it): a grid of the
     /// sequences the data access lists, the selected one (its ID, number and whether it is a
     /// reject), and the part sequences and assembly instances a rework is not to reuse.
-    /// A click on a sequence raises AssemblySequenceClicked.
+    /// A click on a sequence raises AssemblySequenceClicked; any click in the grid, the control's Click.
     /// </summary>
     public class WorkOrderAssemblySeqControl : UserControl
     {
@@ -37,6 +37,8 @@ namespace ZALDETIA.SchedulerNET.BarCoding
             grpSequences.Controls.Add(dgvSequences);
             Controls.Add(grpSequences);
             dgvSequences.CellClick += (sender, e) => { if (e.RowIndex >= 0 && AssemblySequenceClicked != null) AssemblySequenceClicked(this, EventArgs.Empty); };
+            // A click in the grid is the control's click, which the scan form answers by giving the scanner its input back.
+            dgvSequences.Click += (sender, e) => OnClick(e);
         }
 
         /// <summary>Sets the data access and the work order whose sequences are listed; what was chosen not to reuse is forgotten.</summary>
