@@ -159,12 +159,14 @@ namespace TenTec.Windows.iGridLib
             }
         }
 
-        /// <summary>The grid inside fills the control: its clicks are the control's.</summary>
+        /// <summary>The grid inside fills the control: its clicks, keys and mouse releases are the control's.</summary>
         protected override void OnControlAdded(ControlEventArgs e)
         {
             base.OnControlAdded(e);
             e.Control.MouseClick += (sender, args) => OnMouseClick(args);
             e.Control.MouseDoubleClick += (sender, args) => OnMouseDoubleClick(args);
+            e.Control.MouseUp += (sender, args) => OnMouseUp(args);
+            e.Control.KeyDown += (sender, args) => OnKeyDown(args);
         }
     }
 }

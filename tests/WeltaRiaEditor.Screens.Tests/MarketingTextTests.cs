@@ -47,5 +47,29 @@ namespace WeltaRiaEditor.Screens.Tests
             Assert.Equal(new[] { "5 3 1 " }, deleted.Select(t => $"{t.TreeNodeID} {(int)t.NodeType} {t.DisplayOrder} {t.Text}"));
             Assert.Contains(dataAccess.Calls, c => c.MethodName == "SaveChangeControlChange");
         }
+
+        [Fact]
+        public void TheDeleteKeyInTheGridClearsTheSelectedTextWhichTheSaveDeletes()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetAllTreeNodes"] = new ProductTreeNodeList { new ProductTreeNode { ID = 5, Name = "Windows" } };
+            dataAccess.Answers["GetMarketingText"] = new List<ProductTreeMarketingText> { new ProductTreeMarketingText(5, TormeVex.InTreeTypes.ProductTreeNode, 0, "Best seller") };
+            EditorAppObject editor = EditorMemory.Editor(dataAccess);
+            typeof(EditorAppObject).GetProperty("ChangeControl").SetValue(editor, new WeltaRiaEditor.TemplatesLogicCore.PKChangeControl(1, Guid.NewGuid(), "demo", editor.DataAccess));
+            Func<Form, DialogResult> answer = f => f is TormeVex.ZALDETIAThreadBox4 ? DialogResult.None : DialogResult.OK;
+            using (var form = new FormMarketingText(editor))
+            {
+                MessageBoxCloser.Answer(() => form.Show(), answer);
+                form.Enabled = true;
+                // The key as the window hands it to the grid the user types in.
+                DataGridView cells = ((iGrid)form.Controls.Find("igMarketingText", true)[0]).Controls.OfType<DataGridView>().Single();
+                cells.CurrentCell = cells.Rows[0].Cells[2];
+                typeof(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(cells, new object[] { new KeyEventArgs(Keys.Delete) });
+                Assert.Equal(string.Empty, cells.Rows[0].Cells[2].Value);
+                MessageBoxCloser.Answer(() => ((Button)form.Controls.Find("btnSave", true)[0]).PerformClick(), answer);
+            }
+            var deleted = (IEnumerable<ProductTreeMarketingText>)dataAccess.Calls.Single(c => c.MethodName == "DeleteMarketingText").Args[0];
+            Assert.Equal(new[] { "5 3 0 " }, deleted.Select(t => $"{t.TreeNodeID} {(int)t.NodeType} {t.DisplayOrder} {t.Text}"));
+        }
     }
 }
