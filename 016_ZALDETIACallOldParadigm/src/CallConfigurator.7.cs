@@ -599,7 +599,7 @@ namespace ZALDETIA.CallOldParadigm
             // add something to configuratorpath down here to create file called PK#/pk_access.txt (in the shared) folder and add a single word to it change the word date 
             if ((m_oAppConfig != null) && m_oAppConfig.UseSharedAppFolderForTerminalServices && TerminalServer.IsTerminalSession())
             {
-                var accessFile = configuratorPath + @"\" + "PK" + pkVersion.ToString() + @"\" + "pk_access.txt";
+                var accessFile = configuratorPath + @"\" + "pk" + pkVersion.ToString() + @"\" + "pk_access.txt";
 
                 // Use try/catch to write to this file, since StreamWriter can not be created if a user does not have rights to this shared directory.  
                 // Not being able to write does not warrant throwing an exception.

@@ -330,8 +330,8 @@ namespace ZALDETIA.PartsConfigurator
 		/// <summary>
 		/// Builds the path to ParadigmPlusParts.mdb. Only a terminal session with the shared app
 		/// folder enabled uses the terminal server layout; otherwise the file sits under the given
-		/// directory in "PK&lt;version&gt;". For example, version 5 gives
-		/// "...\PK5\ParadigmPlusParts.mdb".
+		/// directory in "pk&lt;version&gt;". For example, version 5 gives
+		/// "...\pk5\ParadigmPlusParts.mdb".
 		/// </summary>
 		public string GetPathToUnbrandedPartsDatabase(int PartsPKVersionNumber, string AppPartsConfiguratorDirectory)
 		{
@@ -354,9 +354,7 @@ namespace ZALDETIA.PartsConfigurator
 			}
 			else
 			{
-				// The folder prefix here is uppercase "PK", while the terminal server branches use
-				// lowercase "pk".
-				sPathToOnlyUnbrandedDatabase = AppPartsConfiguratorDirectory + "\\" + "PK" + PartsPKVersionNumber.ToString() + "\\" + "ParadigmPlusParts.mdb";					    
+				sPathToOnlyUnbrandedDatabase = AppPartsConfiguratorDirectory + "\\" + "pk" + PartsPKVersionNumber.ToString() + "\\" + "ParadigmPlusParts.mdb";					    
 			}
 			return sPathToOnlyUnbrandedDatabase;
 		}

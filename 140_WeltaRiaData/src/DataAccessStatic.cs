@@ -346,9 +346,9 @@ namespace WeltaRia.Data
         sBackendName = string.Empty;
       }
       // Example: configuratorPath C:\Cfg, pkVersion -1, brand 0 and two keys give
-      // C:\Cfg\PK-1\Attributes12. The opened file is then ...\Attributes12\AttributeDB12. A
+      // C:\Cfg\pk-1\Attributes12. The opened file is then ...\Attributes12\AttributeDB12. A
       // nonzero brand puts its backend name between the version and the Attributes folder.
-      string sRaptorDBFolder = configuratorPath + @"\PK" + (pkVersion < 0 ? pkVersion.ToString() : raptorDBInfo.DLLPKVersion.ToString()) + sBackendName + (twoAttrKey ? @"\Attributes12" : @"\Attributes");
+      string sRaptorDBFolder = configuratorPath + @"\pk" + (pkVersion < 0 ? pkVersion.ToString() : raptorDBInfo.DLLPKVersion.ToString()) + sBackendName + (twoAttrKey ? @"\Attributes12" : @"\Attributes");
       return sRaptorDBFolder;
     }
 

@@ -248,7 +248,7 @@ namespace WeltaRia.PKTestHarness
                 sPath = Application.StartupPath;
             }
 
-            return Path.Combine(sPath, selectedItem.WorkingPath, "PK" + selectedItem.PKVersion.ToString());
+            return Path.Combine(sPath, selectedItem.WorkingPath, "pk" + selectedItem.PKVersion.ToString());
         }
 
         private void miAbout_Click(object sender, EventArgs e)

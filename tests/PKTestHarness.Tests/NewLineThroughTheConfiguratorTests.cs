@@ -91,7 +91,7 @@ namespace PKTestHarness.Tests
         private FormNewTestHarness HarnessOverVersion101(string quickCode)
         {
             MakeClientFolderOverABrand();
-            using (var connection = new SQLiteConnection("Data Source=" + Path.Combine(m_sPKRoot, "PK101", "ParadigmPlus.db3")))
+            using (var connection = new SQLiteConnection("Data Source=" + Path.Combine(m_sPKRoot, "pk101", "ParadigmPlus.db3")))
             using (var command = connection.CreateCommand())
             {
                 connection.Open();
@@ -167,7 +167,7 @@ namespace PKTestHarness.Tests
                 // The test version is selected at the start; no test PK stands beside the program.
                 List<string> said = Click(form, "toolStripButtonMyBuild", f => DialogResult.OK);
                 Assert.Equal("My Build", said[0]);
-                Assert.Equal("The local test database " + Path.Combine(Application.StartupPath, "Configurators\\PP\\PP1", "PK-1") + " is missing.", said[1]);
+                Assert.Equal("The local test database " + Path.Combine(Application.StartupPath, "Configurators\\PP\\PP1", "pk-1") + " is missing.", said[1]);
             }
         }
     }

@@ -43,21 +43,21 @@ namespace WeltaRia.Client.Tests
         public void UnitTestConfiguratorStartsOverTheTestPKsLocalDatabaseAndRefusesAFolderWithout()
         {
             string clientFolder = Path.Combine(Path.GetTempPath(), "unittestpk" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(Path.Combine(clientFolder, "PK-1"));
+            Directory.CreateDirectory(Path.Combine(clientFolder, "pk-1"));
             try
             {
                 PKToolsConfig toolsConfig = new PKToolsConfig(PKToolsConfig.PKTools.PKTestHarness);
                 clsUser user = new clsUser { UserID = Guid.NewGuid(), UserName = "tester" };
                 PreloadedUserClientQuote preloaded = new PreloadedUserClientQuote();
                 preloaded.Load(toolsConfig, null, null, user, Guid.Empty, null, DateTime.Today, null, null);
-                // The test PK (version -1) in the client folder's PK-1.
+                // The test PK (version -1) in the client folder's pk-1.
                 ConfiguratorStructPP version = new ConfiguratorStructPP { PKVersion = -1, WorkingPath = clientFolder };
                 Func<IConfigurator> create = () => UnitTestHelperRoutines.CreateConfigurator(ConfiguratorDataAccessModes.Local, toolsConfig, null, version, 0, preloaded,
                     false, null, default(CompiledPKDLLTypes), null, null, true, true, true, true, DateTime.MinValue, DateTime.MinValue, PKDataMethods.Unknown, null, false, null, false, default(WebConfiguratorContext));
 
                 Assert.IsType<MissingTestHarnessLocalDBException>(Assert.ThrowsAny<Exception>(() => create()));
 
-                using (System.Data.SQLite.SQLiteConnection connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(clientFolder, "PK-1", "ParadigmPlus.db3")))
+                using (System.Data.SQLite.SQLiteConnection connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(clientFolder, "pk-1", "ParadigmPlus.db3")))
                 {
                     connection.Open();
                     using (System.Data.SQLite.SQLiteCommand command = connection.CreateCommand())

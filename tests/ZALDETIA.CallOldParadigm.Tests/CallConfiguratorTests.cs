@@ -113,7 +113,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 Assert.Equal(101, newest.PKVersion);
 
                 // The PK version's brand database, in the version's folder beside the configurator.
-                string pkFolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101", "PK101");
+                string pkFolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101", "pk101");
                 Directory.CreateDirectory(pkFolder);
                 System.Data.SQLite.SQLiteConnection.CreateFile(Path.Combine(pkFolder, "ParadigmPlus.db3"));
                 CallConfigurator callConfigurator = new CallConfigurator(newest, null, localData, null, Guid.Empty, null, null);
@@ -250,7 +250,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
             {
                 CallConfigurator callConfigurator = ConfiguratorOverABrand(folder, pkRoot);
                 // The brand database's quick codes: none of the standards, one of its QuickCode table (WeltaRia.Data's Standard).
-                Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "PK101", "ParadigmPlus.db3")),
+                Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "pk101", "ParadigmPlus.db3")),
                     "CREATE TABLE WindowsetStandards (standardid text, quickcode text, WSID int)",
                     "CREATE TABLE WindowsetStandards2 (standardid text, quickcode text, WSID int, Height real, Width real, numberwide int)",
                     "CREATE TABLE QuickCode (id text, code text, stopatlayout int, Windowsetid int, numberwide int)",
@@ -307,7 +307,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
             ConfiguratorStruct newest = localData.GetNewestVersion(configuratorID);
 
             // The version's brand database (the main brand's) with one window set of one window.
-            string pkFolder = Path.Combine(pkRoot, "PK101");
+            string pkFolder = Path.Combine(pkRoot, "pk101");
             Guid colors = Guid.NewGuid(), color = Guid.NewGuid();
             Directory.CreateDirectory(pkFolder);
             Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkFolder, "ParadigmPlus.db3")),

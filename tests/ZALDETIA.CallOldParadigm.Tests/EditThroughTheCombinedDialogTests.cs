@@ -27,7 +27,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
 
                 // The brand's product tree, which the session offers: the window set's node.
-                using (var brand = new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "PK101", "ParadigmPlus.db3")))
+                using (var brand = new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "pk101", "ParadigmPlus.db3")))
                 using (var command = brand.CreateCommand())
                 {
                     brand.Open();

@@ -35,7 +35,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
             {
                 CallConfigurator callConfigurator = (CallConfigurator)Helper("ConfiguratorOverABrand").Invoke(null, new object[] { folder, pkRoot });
                 // The brand's PK library 240: each window's sash in its colour, the common's frame.
-                Helper("CompilePK").Invoke(null, new object[] { Path.Combine(pkRoot, "PK101", "library", "PK240.dll"),
+                Helper("CompilePK").Invoke(null, new object[] { Path.Combine(pkRoot, "pk101", "library", "PK240.dll"),
                     "namespace WeltaRia.PKLibrary { public class BillOfMaterials : WeltaRia.AVSAPKLibrary { " +
                     "public void CSAfterWindowBOMCalculated(WeltaRia.AWindow window) { TormeVex.MultilevelBom sash = new TormeVex.MultilevelBom(\"Sash\", 2); " +
                     "sash.Parts.Add(new TormeVex.MultilevelBomPart(\"SASH-\" + window.QuestionGroups.FindQuestion(\"COLOR\").CurrentAnswer.BackendName, 2)); window.MultiLevelBOM.Add(sash); } " +

@@ -23,7 +23,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
             {
                 // 172's configurator over the brand, with its quick code DH1, installed as another type (1), which runs in a domain of its own.
                 typeof(CallConfiguratorTests).GetMethod("ConfiguratorOverABrand", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { folder, pkRoot });
-                Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "PK101", "ParadigmPlus.db3")),
+                Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "pk101", "ParadigmPlus.db3")),
                     "CREATE TABLE WindowsetStandards (standardid text, quickcode text, WSID int)",
                     "CREATE TABLE WindowsetStandards2 (standardid text, quickcode text, WSID int, Height real, Width real, numberwide int)",
                     "CREATE TABLE QuickCode (id text, code text, stopatlayout int, Windowsetid int, numberwide int)",

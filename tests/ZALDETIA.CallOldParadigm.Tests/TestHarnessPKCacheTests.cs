@@ -18,9 +18,9 @@ namespace ZALDETIA.CallOldParadigm.Tests
             try
             {
                 typeof(CallConfiguratorTests).GetMethod("ConfiguratorOverABrand", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { folder, pkRoot });
-                // The brand as the test harness runs its live PK (version -1, in its PK-1 folder), whose DLL list names its window.
-                Directory.Move(Path.Combine(pkRoot, "PK101"), Path.Combine(pkRoot, "PK-1"));
-                using (BinaryWriter list = new BinaryWriter(File.Create(Path.Combine(pkRoot, "PK-1", "PK_DLLList_0.dat"))))
+                // The brand as the test harness runs its live PK (version -1, in its pk-1 folder), whose DLL list names its window.
+                Directory.Move(Path.Combine(pkRoot, "pk101"), Path.Combine(pkRoot, "pk-1"));
+                using (BinaryWriter list = new BinaryWriter(File.Create(Path.Combine(pkRoot, "pk-1", "PK_DLLList_0.dat"))))
                 {
                     list.Write(1);
                     list.Write((int)PKDLLTypes.Window); list.Write(12); list.Write(0); list.Write("W12.dll"); list.Write("W12.dll"); list.Write(-1);

@@ -21,7 +21,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 CallConfigurator callConfigurator = (CallConfigurator)typeof(CallConfiguratorTests).GetMethod("ConfiguratorOverABrand", BindingFlags.NonPublic | BindingFlags.Static)
                     .Invoke(null, new object[] { folder, pkRoot });
                 Guid group = Guid.NewGuid(), jambDepth = Guid.NewGuid(), standard = Guid.NewGuid(), wide = Guid.NewGuid(), exterior = Guid.NewGuid(), brickmould = Guid.NewGuid(), none = Guid.NewGuid();
-                using (var connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "PK101", "ParadigmPlus.db3")))
+                using (var connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "pk101", "ParadigmPlus.db3")))
                 {
                     connection.Open();
                     foreach (string sql in new[] {

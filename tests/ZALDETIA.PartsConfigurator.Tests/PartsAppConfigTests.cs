@@ -24,7 +24,7 @@ namespace ZALDETIA.PartsConfigurator.Tests
                 Assert.True(config.AddPriceAsModifier);
                 Assert.Equal(PartConfiguratorBehaviorType.StockUnit, config.PartConfiguratorBehaviorType);
                 Assert.Equal("NON STOCK", config.NonStockPartType);
-                Assert.Equal(@"C:\Parts\PK5\ParadigmPlusParts.mdb", config.GetPathToUnbrandedPartsDatabase(5, @"C:\Parts"));
+                Assert.Equal(@"C:\Parts\pk5\ParadigmPlusParts.mdb", config.GetPathToUnbrandedPartsDatabase(5, @"C:\Parts"));
             }
             finally
             {

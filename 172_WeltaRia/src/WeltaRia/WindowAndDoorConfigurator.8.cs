@@ -462,11 +462,11 @@ namespace WeltaRia
             if (debug != 0) dbSharedDir = CommonLibrary.Constants.GeneralConstants.DEBUGProjectsDirectory + "ZALDETIA\\asikernel\\database";
 
             // Versioned directories get no number here; the per-brand version is appended later,
-            // so "...\PK" plus 3045 becomes "...\PK3045". Unversioned ones carry pkversionnum now,
-            // for example "...\PK-1".
+            // so "...\pk" plus 3045 becomes "...\pk3045". Unversioned ones carry pkversionnum now,
+            // for example "...\pk-1".
             var pkDir = testharness
                 ? "C:\\test"
-                : Path.Combine(spkpath, "PK" + (isPKVersioned ? "" : pkversionnum.ToString()));
+                : Path.Combine(spkpath, "pk" + (isPKVersioned ? "" : pkversionnum.ToString()));
             var pkDirShared = pkDir;
             // On a terminal session with the shared app folder enabled, the shared PK directory
             // moves under TerminalServerDatabaseDirectory. This happens unless sharing is enabled
@@ -477,7 +477,7 @@ namespace WeltaRia
                     appConfig.TerminalServicesSharedPKDatabaseMinimumPKVersion > pkversionnum ||
                     pkversionnum <= 0) // don't use the shared database if we have a version less than specified.
                     // pkversionnum is be 0 when running against test pk for harness tests
-                    pkDirShared = Path.Combine(appConfig.TerminalServerDatabaseDirectory, sprivatepath, "PK" +
+                    pkDirShared = Path.Combine(appConfig.TerminalServerDatabaseDirectory, sprivatepath, "pk" +
                                   (isPKVersioned ? "" : pkversionnum.ToString()));
                 // For unversioned PK on a terminal session the local directory follows the shared
                 // one, so both point at the same files.
