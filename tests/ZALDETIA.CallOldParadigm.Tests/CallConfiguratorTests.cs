@@ -164,6 +164,30 @@ namespace ZALDETIA.CallOldParadigm.Tests
         }
 
         [Fact]
+        public void TheConfiguratorsDataAccessReadsTheLeadTimeCodesOfTheClientFoldersLocalDatabase()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            // The client's local database beside the program, whose folder's path holds capitals, as the README's client folders do.
+            string braberen = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Braberen.sdf");
+            try
+            {
+                CallConfigurator callConfigurator = ConfiguratorOverABrand(folder, pkRoot);
+                Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + braberen), "CREATE TABLE LeadTimeCodes (Code TEXT, LeadTime INT)", "INSERT INTO LeadTimeCodes VALUES ('RUSH', 5)");
+                WindowAndDoorConfigurator configurator = (WindowAndDoorConfigurator)callConfigurator.CreateCustomUseConfiguratorNoDomain(Guid.Empty, 0, null, null);
+                Assert.Equal(5, ((WeltaRia.Data.LocalDataAccess)configurator.CurrentDataAccess).GetLeadTimeCodeValue("RUSH"));
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
+                File.Delete(braberen);
+            }
+        }
+
+        [Fact]
         public void EditingAnAnswerOfASavedLineChangesItsDescriptionAndPrice()
         {
             string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;

@@ -449,9 +449,8 @@ namespace WeltaRia
                                            CommonLibrary.TerminalServer.TerminalServer.IsTerminalSession();
 
             // Strips the private folder name out of the PK path, case-insensitively. For example
-            // "C:\App\Priv\PK" with private folder "Priv" becomes "c:\app\\pk". The result is
-            // lower-cased.
-            var pkPath = spkpath.ToLower().Replace(sprivatepath.ToLower(), "");
+            // "C:\App\Priv\PK" with private folder "priv" becomes "C:\App\\PK".
+            var pkPath = System.Text.RegularExpressions.Regex.Replace(spkpath, System.Text.RegularExpressions.Regex.Escape(sprivatepath), "", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
             m_ConfigAppObject.AppPath = pkPath;
 
             var dbSharedDir = pkPath;
