@@ -971,12 +971,12 @@ namespace ZALDETIA.ApplicationObject
             }
 
             // cleanup Client directories that do not have entries in the versions tables.
-            foreach(string sSubDirPath in Directory.GetDirectories(UserProfileDirectory + "\\Configurators\\PP\\PP1", "pk*", SearchOption.TopDirectoryOnly))
+            foreach(string sSubDirPath in Directory.GetDirectories(UserProfileDirectory + "\\Configurators\\PP\\PP1", "PK*", SearchOption.TopDirectoryOnly))
             {
                 string sVersion;
 
-                // The folders are matched by the pattern "pk*", and the first two characters are
-                // dropped to get the version number. For example, "pk15" gives 15. Names that
+                // The folders are matched by the pattern "PK*", and the first two characters are
+                // dropped to get the version number. For example, "PK15" gives 15. Names that
                 // aren't positive numbers are left alone.
                 sVersion = Path.GetFileName(sSubDirPath).Substring("pk".Length);
 
