@@ -449,9 +449,8 @@ namespace WeltaRia
                                            CommonLibrary.TerminalServer.TerminalServer.IsTerminalSession();
 
             // Strips the private folder name out of the PK path, case-insensitively. For example
-            // "C:\App\Priv\PK" with private folder "Priv" becomes "c:\app\\pk". The result is
-            // lower-cased.
-            var pkPath = spkpath.ToLower().Replace(sprivatepath.ToLower(), "");
+            // "C:\App\Priv\PK" with private folder "priv" becomes "C:\App\\PK".
+            var pkPath = System.Text.RegularExpressions.Regex.Replace(spkpath, System.Text.RegularExpressions.Regex.Escape(sprivatepath), "", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
             m_ConfigAppObject.AppPath = pkPath;
 
             var dbSharedDir = pkPath;
@@ -462,11 +461,11 @@ namespace WeltaRia
             if (debug != 0) dbSharedDir = CommonLibrary.Constants.GeneralConstants.DEBUGProjectsDirectory + "ZALDETIA\\asikernel\\database";
 
             // Versioned directories get no number here; the per-brand version is appended later,
-            // so "...\PK" plus 3045 becomes "...\PK3045". Unversioned ones carry pkversionnum now,
-            // for example "...\PK-1".
+            // so "...\pk" plus 3045 becomes "...\pk3045". Unversioned ones carry pkversionnum now,
+            // for example "...\pk-1".
             var pkDir = testharness
                 ? "C:\\test"
-                : Path.Combine(spkpath, "PK" + (isPKVersioned ? "" : pkversionnum.ToString()));
+                : Path.Combine(spkpath, "pk" + (isPKVersioned ? "" : pkversionnum.ToString()));
             var pkDirShared = pkDir;
             // On a terminal session with the shared app folder enabled, the shared PK directory
             // moves under TerminalServerDatabaseDirectory. This happens unless sharing is enabled
@@ -477,7 +476,7 @@ namespace WeltaRia
                     appConfig.TerminalServicesSharedPKDatabaseMinimumPKVersion > pkversionnum ||
                     pkversionnum <= 0) // don't use the shared database if we have a version less than specified.
                     // pkversionnum is be 0 when running against test pk for harness tests
-                    pkDirShared = Path.Combine(appConfig.TerminalServerDatabaseDirectory, sprivatepath, "PK" +
+                    pkDirShared = Path.Combine(appConfig.TerminalServerDatabaseDirectory, sprivatepath, "pk" +
                                   (isPKVersioned ? "" : pkversionnum.ToString()));
                 // For unversioned PK on a terminal session the local directory follows the shared
                 // one, so both point at the same files.
