@@ -12,7 +12,7 @@ namespace ZALDETIA.LocalDataAccess
     /// </summary>
     public partial class clsDataAccess
     {
-        /// <summary>The client as the local store has it (ID and name); null when it has none with that ID.</summary>
+        /// <summary>The client as the local store has it (ID and name); an empty one, as the server gives it, when it has none with that ID.</summary>
         public Clients GetClientBilling(Guid ClientID)
         {
             lock (m_oLockObject)
@@ -22,7 +22,7 @@ namespace ZALDETIA.LocalDataAccess
                 {
                     object value = command.ExecuteScalar();
                     if (value == null)
-                        return null;
+                        return new Clients();
                     return new Clients { ClientID = ClientID, ClientName = value == DBNull.Value ? string.Empty : value.ToString() };
                 }
             }

@@ -153,6 +153,16 @@ namespace CydeTro.Tests
         }
 
         [Fact]
+        public void AQuoteOfAClientTheLocalDatabaseLacksIsListedWithNoAccountName()
+        {
+            clsQuotation oQuote = Quote("Vivante");
+            oQuote.ClientID = Guid.NewGuid();
+            m_oPoints.BeforeQuoteOpen(oQuote, m_oAppObject);
+            Assert.Empty(MessageBoxCloser.Answer(() => m_oPoints.AfterQuoteOpen(oQuote, m_oAppObject), dialog => DialogResult.OK));
+            Assert.Equal("", MilenixFile().SelectSingleNode("/Data/Quotes/Quote[@QuoteNumber='Q-100']/QuoteAccountName").InnerText);
+        }
+
+        [Fact]
         public void ALineQuantityOver99AndAMarketingLineOver10AreRefusedWithTheirMessages()
         {
             clsQuotation oQuote = Quote("Vivante");
