@@ -32,10 +32,10 @@ namespace WeltaRia
             }
         }
 
-        /// <summary>The backend name of the current answer; "" when there is none.</summary>
+        /// <summary>The backend name of the current answer; null when there is none (261's and 263's callers test it for Nothing).</summary>
         public string CurrentAnswerBackendName
         {
-            get { return CurrentAnswer == null ? "" : CurrentAnswer.BackendName; }
+            get { return CurrentAnswer == null ? null : CurrentAnswer.BackendName; }
         }
 
         public float CurrentFloatValue { get; set; }

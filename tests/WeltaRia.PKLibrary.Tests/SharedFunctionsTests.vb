@@ -1,4 +1,5 @@
 Imports System.Collections
+Imports System.Collections.Generic
 Imports WeltaRia
 Imports WeltaRia.PKLibrary
 Imports Xunit
@@ -145,6 +146,43 @@ Public Class SharedFunctionsTests
         Assert.Equal("WHITE", color.CurrentAnswer.BackendName)
         Assert.Same(standard.GetGrilleApp(5), standard.Grilleapp)
         Assert.True(colonial.Questions(0).Visible)
+    End Sub
+
+    ''' <summary>A library whose glass costing weighs every pane 30.</summary>
+    Private Class GlassLibrary
+        Inherits VSALibrary
+        Public Overrides Function RunPKLibraryClassFunction(ByVal LibraryID As Integer, ByVal ClassName As String, ByVal FunctionName As String, ByVal ParamArray Parameters() As Object) As Object
+            Return 30.0F
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub AForgentTopSashWithNoSashSplitAnswerWeighsTheSameWhateverItsUpperGlassUnitsHeight()
+        Dim weights As New List(Of Single)
+        Dim tree As New System.Data.DataTable
+        tree.Columns.Add("NAME")
+        tree.Columns.Add("PARENT", GetType(Integer))
+        tree.Rows.Add("Double Hung", 0)
+        For Each glassHeight As Single In {20, 40}
+            Dim oWindow = Unit(New Windowset With {.Name = "Double Hung", .DisplayName = "Double Hung"}, 0, "Forgent Series")
+            Dim asUnit As AWindow = oWindow
+            asUnit.LibraryObject = New VSALibrary With {.PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            asUnit.PropertyBag = New Hashtable
+            asUnit.SubUnitName = "Unit"
+            asUnit.Width = 36
+            asUnit.Height = 60
+            asUnit.Dimensions = New DimensionList From {New Dimension With {.BackendName = "Sash Split"}, New Dimension With {.BackendName = "Custom Sash Split"}}
+            Dim upper As AWindow = New Window With {.SubUnitName = "Upper Glass", .Width = 32, .Height = 28, .ParentWindow = oWindow}
+            upper.ParentCommon = New VSACommon With {.LibraryObject = New GlassLibrary}
+            upper.glass.Add(New Glass With {.GlassShape = WindowTypes.Rectangle})
+            upper.Dimensions = New DimensionList From {New Dimension With {.BackendName = "Glass Height", .Value = glassHeight}}
+            asUnit.SubUnits.Add(upper)
+            weights.Add(CSSharedFunctions.CustomValue("CalculateTopSashWeight", , oWindow))
+        Next
+
+        ' With no sash split answer the top glass unit's height stays 0 (261's rule), so the upper glass unit's height is not read.
+        Assert.True(weights(0) > 30)
+        Assert.Equal(weights(0), weights(1))
     End Sub
 
 End Class
