@@ -46,13 +46,21 @@ Public Class GeneratedPricingTests
             common.Windows.Add(unit)
             common.WindowSets.Add(windowset)
 
-            pricing.Pricing(common)
+            ' On a machine whose culture writes a decimal comma, as 046's list of a common's modifiers totals them
+            ' (the stock unit comparison, the invoice) and 267's client discounts read them.
+            Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Try
+                pricing.Pricing(common)
 
-            ' Book 8's hardware rule prices the unit's window opening control device from its attribute price.
-            Dim entry = Assert.Single(pricing.PricingHistory, Function(h) h.RuleID = 87321)
-            Assert.Equal(24.5F, entry.Value)
-            Dim device = common.PricingModifiers.Cast(Of TormeVex.NameValue.clsNameValueVisible)().Single(Function(m) m.Name = "Window Opening Control Device")
-            Assert.Equal("24.5", device.Value)
+                ' Book 8's hardware rule prices the unit's window opening control device from its attribute price.
+                Dim entry = Assert.Single(pricing.PricingHistory, Function(h) h.RuleID = 87321)
+                Assert.Equal(24.5F, entry.Value)
+                Assert.Single(common.PricingModifiers.Cast(Of TormeVex.NameValue.clsNameValueVisible)(), Function(m) m.Name = "Window Opening Control Device")
+                Assert.Equal(24.5, New TormeVex.NameValue.clsNameValueVisibleList(common.PricingModifiers).TotalAmount, 3)
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
         End Using
     End Sub
 

@@ -35,6 +35,25 @@ namespace ZALDETIA.StockUnitManagement.Tests
         }
 
         [Fact]
+        public void PricingDifferences_ReadTheModifiersInTheMachinesCulture()
+        {
+            var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+            var errors = new PricingErrorList();
+            try
+            {
+                // A decimal comma culture; the stored modifiers as 054's GetPricingModifiers writes them.
+                System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+                errors.AddDifferences(Mods("Base", 10.0.ToString()), Mods("Base", 12.5.ToString()));
+            }
+            finally
+            {
+                System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+            }
+
+            Assert.Equal(new[] { 2.5, 2.5 }, errors.Select(e => e.PriceDifference));
+        }
+
+        [Fact]
         public void UpgradingAUnitWithoutSavedConfiguration_IsAFatalErrorAndSavesNothing()
         {
             var unit = new StockUnit { SKUNumber = "SU-1", UnitConfigHashCode = "A", Token = "T", OriginalDescription = "D" };

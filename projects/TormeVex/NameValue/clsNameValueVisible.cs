@@ -39,11 +39,11 @@ namespace TormeVex.NameValue
 
         public string Value { get; set; }
 
-        /// <summary>Value as a number (0 when the text is empty); setting it writes the text in invariant culture.</summary>
+        /// <summary>Value as a number (0 when the text is empty), in the machine's culture, as the first commit writes and reads modifiers' values.</summary>
         public double ValueD
         {
-            get { return string.IsNullOrEmpty(Value) ? 0 : double.Parse(Value, CultureInfo.InvariantCulture); }
-            set { Value = value.ToString(CultureInfo.InvariantCulture); }
+            get { return string.IsNullOrEmpty(Value) ? 0 : double.Parse(Value, CultureInfo.CurrentCulture); }
+            set { Value = value.ToString(CultureInfo.CurrentCulture); }
         }
 
         public bool Visible { get; set; }

@@ -342,7 +342,8 @@ Public MustInherit Class NonCS_Pricing
     End Function
     ''' <summary>
     ''' The price modifiers of every container, added up by name in the order first met, as the
-    ''' common's pricing modifiers (the configurator's dealer price is their sum): a temporary
+    ''' common's pricing modifiers (the configurator's dealer price is their sum; their values
+    ''' in the machine's culture, as 267's client discounts read them): a temporary
     ''' modifier (the second value the generator writes for it) or one no rule set is left out.
     ''' </summary>
     Protected Overridable Sub CopyPriceModsToCommon()
@@ -370,7 +371,7 @@ Public MustInherit Class NonCS_Pricing
         Next
         m_Common.PricingModifiers.Clear()
         For Each oTotal As ScriptPriceMod In lTotals
-            m_Common.PricingModifiers.Add(New NameValue.clsNameValueVisible(oTotal.Name, oTotal.Value.ToString(Globalization.CultureInfo.InvariantCulture), True))
+            m_Common.PricingModifiers.Add(New NameValue.clsNameValueVisible(oTotal.Name, oTotal.Value.ToString(), True))
         Next
     End Sub
 
