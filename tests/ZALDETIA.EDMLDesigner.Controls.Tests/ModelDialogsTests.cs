@@ -105,6 +105,34 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
         }
 
         [Fact]
+        public void AConnectionPointsCoordinatesAreReadByTheGeneratedCodeAsEntered()
+        {
+            System.Globalization.CultureInfo culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+            try
+            {
+                // A decimal-comma machine; the box takes a point as a click writes it.
+                System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+                AddConnectionPointForm form = new AddConnectionPointForm { NewConnectionPointType = AddConnectionPointControl.NewConnectionPointTypes.AnchorConnectionPoint };
+                form.Show();
+                System.Func<Control, System.Collections.Generic.IEnumerable<TextBox>> boxes = null;
+                boxes = c => c.Controls.OfType<TextBox>().Concat(c.Controls.Cast<Control>().SelectMany(child => boxes(child)));
+                TextBox[] entry = boxes(form).ToArray();
+                entry[1].Text = "1.5";
+                entry[2].Text = "36.25";
+
+                // 025's StaticValue writes the point into the PK's code.
+                AnchorConnectionPoint point = Assert.IsType<AnchorConnectionPoint>(form.NewConnectionPoint);
+                Assert.Equal(1.5f, ((System.CodeDom.CodePrimitiveExpression)point.Point.X.GenerateExpression()).Value);
+                Assert.Equal(36.25f, ((System.CodeDom.CodePrimitiveExpression)point.Point.Y.GenerateExpression()).Value);
+                form.Dispose();
+            }
+            finally
+            {
+                System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+            }
+        }
+
+        [Fact]
         public void AStaticValueTakesThePresetAngleChosenByItsName()
         {
             StaticValue angle = new StaticValue("0", "Double");

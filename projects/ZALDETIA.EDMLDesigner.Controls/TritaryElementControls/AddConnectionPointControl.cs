@@ -70,7 +70,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
             set { oNewConnectionPointType = value; UpdateNewConnectionPoint(); }
         }
 
-        /// <summary>The point as entered; null until its ID and both coordinates are given.</summary>
+        /// <summary>The point as entered (its values in the machine's culture, as 025's StaticValue reads them); null until its ID and both coordinates are given.</summary>
         public AConnectionPoint NewConnectionPoint { get; private set; }
 
         [DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
@@ -89,8 +89,8 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
                 AConnectionPoint oPoint = NewConnectionPointType == NewConnectionPointTypes.AnchorConnectionPoint
                     ? (AConnectionPoint)new AnchorConnectionPoint() : new GenericConnectionPoint();
                 oPoint.ID = tbxID.Text;
-                oPoint.Point.X = new StaticValue(dX.ToString(CultureInfo.InvariantCulture), "Single");
-                oPoint.Point.Y = new StaticValue(dY.ToString(CultureInfo.InvariantCulture), "Single");
+                oPoint.Point.X = new StaticValue(dX.ToString(), "Single");
+                oPoint.Point.Y = new StaticValue(dY.ToString(), "Single");
                 NewConnectionPoint = oPoint;
             }
             btnAdd.Enabled = NewConnectionPoint != null;
