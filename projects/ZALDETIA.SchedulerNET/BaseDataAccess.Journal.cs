@@ -14,8 +14,8 @@ namespace ZALDETIA.SchedulerNET
         /// the Cache (table InventoryTransaction) only when the page asked for is past the pages loaded,
         /// and PageNumLoaded moves on; the page is then read from the cache. HasPrevious is set past the
         /// first page; HasNext when a loaded page follows or the cache ends on a full page. The filter
-        /// holds FilterType (1 and 2: the last one or two months, 3: StartDate to EndDate); document
-        /// types -1 alone take every type.
+        /// holds FilterType (1 and 2: the last one or two months, 3: StartDate to EndDate; the other ranges'
+        /// DateTime.MinValue, which SQL Server can't take, is sent as NULL); document types -1 alone take every type.
         /// </summary>
         public virtual List<ITransaction> GetAllJournalEntries(int ItemID, int BranchID, List<int> DocTypes, Hashtable Filter, int PageSize,
             ref int PageNumLoaded, int CurrentPage, DataSet Cache, ref bool HasPrevious, ref bool HasNext, string DocumentNumber,
@@ -25,8 +25,8 @@ namespace ZALDETIA.SchedulerNET
             {
                 bool allTypes = DocTypes.Count == 1 && DocTypes[0] == -1;
                 DataTable page = Query("GetAllJournalEntries", "@PageNo", CurrentPage, "@PageSize", PageSize, "@ItemID", ItemID, "@BranchID", BranchID,
-                    "@FilterType", Filter == null ? null : Filter["FilterType"], "@StartDate", Filter == null ? null : Filter["StartDate"],
-                    "@EndDate", Filter == null ? null : Filter["EndDate"], "@DocTypes", allTypes ? string.Empty : string.Join(",", DocTypes),
+                    "@FilterType", Filter == null ? null : Filter["FilterType"], "@StartDate", Filter == null ? null : NullDate(Filter["StartDate"] as DateTime? ?? DateTime.MinValue),
+                    "@EndDate", Filter == null ? null : NullDate(Filter["EndDate"] as DateTime? ?? DateTime.MinValue), "@DocTypes", allTypes ? string.Empty : string.Join(",", DocTypes),
                     "@DocumentNumber", DocumentNumber, "@Reason", Reason, "@SubLocation", SubLocation, "@UserName", UserName,
                     "@LotNumber", LotNumber, "@LocationFilter", LocationFilter);
                 page.TableName = "InventoryTransaction";

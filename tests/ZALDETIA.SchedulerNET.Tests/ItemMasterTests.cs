@@ -196,6 +196,33 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.False(next);
         }
 
+        private class JournalQuery : BaseDataAccess
+        {
+            public object[] Parameters;
+
+            protected override DataTable Query(string procedure, params object[] parameters)
+            {
+                Parameters = parameters;
+                return new DataTable();
+            }
+        }
+
+        [Fact]
+        public void AJournalOfTheLastMonthAsksTheServerWithoutDates()
+        {
+            JournalQuery data = new JournalQuery();
+            // As 151's journal fills its filter for every range but the custom one.
+            System.Collections.Hashtable filter = new System.Collections.Hashtable { { "FilterType", 1 }, { "StartDate", DateTime.MinValue }, { "EndDate", DateTime.MinValue } };
+            int loaded = 0;
+            bool previous = false, next = false;
+
+            data.GetAllJournalEntries(1, 0, new List<int> { -1 }, filter, 10, ref loaded, 1, new DataSet(), ref previous, ref next, "", "", "", "", "", 0);
+
+            // Each value as the command takes it: SQL Server holds no date before 1753.
+            for (int i = 0; i < data.Parameters.Length; i += 2)
+                Assert.NotNull(new System.Data.SqlClient.SqlParameter((string)data.Parameters[i], data.Parameters[i + 1] ?? DBNull.Value).SqlValue);
+        }
+
         [Fact]
         public void TheVendorSearchListsTheVendorsFoundAndHandsBackTheChosenOnesIDs()
         {
