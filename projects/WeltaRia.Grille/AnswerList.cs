@@ -11,10 +11,14 @@ namespace WeltaRia
             return (AnswerInt)Find(a => a is AnswerInt && ((AnswerInt)a).IntID == id);
         }
 
-        /// <summary>The answer of that backend name; Nothing when there is none.</summary>
+        /// <summary>
+        /// The answer of that backend name in any case; Nothing when there is none: the pieces name
+        /// one answer in several cases (053's handle locations "... From Bottom Of Sash", which 261
+        /// and 053 compare as "... From Bottom of Sash").
+        /// </summary>
         public Answer this[string BackendName]
         {
-            get { return Find(a => a.BackendName == BackendName); }
+            get { return Find(a => string.Equals(a.BackendName, BackendName, System.StringComparison.OrdinalIgnoreCase)); }
         }
 
         /// <summary>Shows or hides the answers of those backend names.</summary>

@@ -118,6 +118,43 @@ Public Class QuestionFilteringTests
     End Sub
 
     <Fact>
+    Public Sub TheHardwareFilterHidesAHandleLocationTooHighForAShortVivanteCasement()
+        Dim filter = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1005", "WindowQuestionFiltering_Hardware_Accessories", 0), WeltaRia.PKLibrary.WindowQuestionFiltering_Hardware_Accessories)
+        Using database As New LocalDatabase("INSERT INTO AttributesGroup VALUES (451, 0)",
+                                            "INSERT INTO Attributes VALUES (451, 'VV1', 'Low - 18 1/2"" From Bottom of Sash', '', 'True', '2000-01-01')",
+                                            "INSERT INTO Attributes VALUES (451, 'VV1', 'Medium - 28 5/16"" From Bottom of Sash', '', 'True', '2000-01-01')")
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            asUnit.DataAccess = database.Open()
+            Dim tree As New System.Data.DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Casement", 0)
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            asUnit.PropertyBag = New System.Collections.Hashtable
+            Dim windowset As New Windowset With {.Name = "Casement", .DisplayName = "Casement"}
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            asUnit.SeriesName = "Vivante Windows and Doors"
+            asUnit.Height = 60
+            Dim hardware As New QuestionGroup With {.BackendName = "Hardware-Accessories"}
+            Dim location As New Question With {.BackendName = "Window Handle Location", .QuestionType = QuestionTypes.Standard_Question}
+            ' The answers as the PK's own checks name them (261, 053: "... From Bottom of Sash").
+            location.Answers.Add(New Answer With {.BackendName = "Low - 18 1/2"" From Bottom of Sash"})
+            location.Answers.Add(New Answer With {.BackendName = "Medium - 28 5/16"" From Bottom of Sash"})
+            hardware.Questions.Add(location)
+            asUnit.QuestionGroups.Add(hardware)
+
+            filter.Filter(unit)
+
+            ' 60 high: the middle of the sash is 24 above the hinge cut-out, under the medium handle's 29 13/16.
+            Assert.True(location.Visible)
+            Assert.True(location.Answers(0).Visible)
+            Assert.False(location.Answers(1).Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ThePerformanceFilterHidesAnOtherShapesRatingsButShowsItsDescription()
         Dim filter = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1001", "WindowQuestionFiltering_Performance", 0), WeltaRia.PKLibrary.WindowQuestionFiltering_Performance)
         Using database As New LocalDatabase()
