@@ -6,7 +6,11 @@ namespace TormeVex
     [Serializable]
     public class MultilevelBomInstructionList : ZALDETIAArrayList
     {
-        /// <summary>The instruction of that name; Nothing when there is none.</summary>
+        /// <summary>
+        /// The instruction of that name in any case; Nothing when there is none: the bills name one
+        /// instruction in several cases (256 writes "Windows In Current Frame Summary", "Parts for Mull"
+        /// and "Cut length", which 268, 258 and the others read as "Windows in ...", "Parts For Mull", "Cut Length").
+        /// </summary>
         public MultilevelBomInstruction this[string Name]
         {
             get { return ItemByID(Name); }
@@ -17,7 +21,7 @@ namespace TormeVex
             foreach (object item in this)
             {
                 MultilevelBomInstruction instruction = item as MultilevelBomInstruction;
-                if (instruction != null && instruction.Name == Name)
+                if (instruction != null && string.Equals(instruction.Name, Name, StringComparison.OrdinalIgnoreCase))
                     return instruction;
             }
             return null;
