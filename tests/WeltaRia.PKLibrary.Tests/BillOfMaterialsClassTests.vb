@@ -94,4 +94,35 @@ Public Class BillOfMaterialsClassTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AWoodPartWhoseDrawnWidthVariesTakesTheProfileAliasOfItsOwnWidth()
+        Using database As New LocalDatabase()
+            ' A custom unit: the bill takes its short path, then checks each part's values.
+            Dim unit As AWindow = UnitOfType(database, "Custom")
+            unit.ParentWindowset.Name = "Custom Unit"
+            Dim tree As New System.Data.DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Custom Unit", 0)
+            unit.LibraryObject.PropertyBag("SELECT NAME, PARENT FROM Tree WHERE ID = 0") = tree
+            Dim frame As New MultilevelBom("Frame", 1)
+            Dim part As New MultilevelBomPart("Jamb", 1) With {.Description = "Jamb", .WarehouseLocation = "1"}
+            ' A priced, located wood part whose drawn width varies, named as 268's AddProfileWidthThicknessInstructions writes it
+            ' (CheckPartValues reads "Profile Width From Drawing").
+            For Each instruction In {New MultilevelBomInstruction("Profile", "1609"), New MultilevelBomInstruction("Part Class", "Wood Part"),
+                                     New MultilevelBomInstruction("Profile Width from Drawing", "VARIES"),
+                                     New MultilevelBomInstruction("Default Width", "2.5"), New MultilevelBomInstruction("Part Width", "2.25"), New MultilevelBomInstruction("Cost", "1")}
+                part.Instructions.Add(instruction)
+            Next
+            frame.Parts.Add(part)
+            unit.MultiLevelBOM.Add(frame)
+
+            ' As the bills of materials run it, by library ID.
+            unit.LibraryObject.RunPKLibraryClassFunction(240, "BillOfMaterials", "CSAfterCommonBOMCalculated", New Object() {unit.ParentCommon})
+
+            ' Its 2 1/4" width is not the profile's 2 1/2": the part takes the profile's alias.
+            Assert.Equal("1609G", part.Instructions.Item("Profile Alias").Value)
+        End Using
+    End Sub
+
 End Class
