@@ -1,11 +1,17 @@
 using System;
+using System.Runtime.Serialization;
 
 namespace TormeVex
 {
-    /// <summary>A configurator found no PK version (or none for the brand) to configure with.</summary>
+    /// <summary>A configurator found no PK version (or none for the brand) to configure with; it crosses from the configurator's AppDomain to 016's catch.</summary>
+    [Serializable]
     public class MissingPKException : Exception
     {
         public MissingPKException(string message) : base(message)
+        {
+        }
+
+        protected MissingPKException(SerializationInfo info, StreamingContext context) : base(info, context)
         {
         }
     }

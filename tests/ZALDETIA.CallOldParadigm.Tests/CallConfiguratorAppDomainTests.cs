@@ -60,6 +60,38 @@ namespace ZALDETIA.CallOldParadigm.Tests
             }
         }
 
+        [Fact]
+        public void ACopyOfALineWhosePKIsGoneFailsWithTheConfiguratorsMessageFromItsOwnAppDomain()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            try
+            {
+                CallConfigurator callConfigurator = ConfiguratorInItsOwnDomain(folder, pkRoot);
+                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
+                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
+                // The PK's brand versions are gone: the configurator's start refuses in its domain, and 016 ends the copy with its message.
+                using (DbConnection connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + folder + "BrabeRen.db3"))
+                using (DbCommand command = connection.CreateCommand())
+                {
+                    connection.Open();
+                    command.CommandText = "DELETE FROM BrandVersions";
+                    command.ExecuteNonQuery();
+                }
+                WeltaRia.CallConfiguratorCopyParams copy = new WeltaRia.CallConfiguratorCopyParams { LineItemMaster = parameters.LineItemMaster };
+
+                Assert.False(callConfigurator.UpdateLIMForCopy(copy));
+                Assert.Equal("There are no PK versions.", copy.ErrorMessage);
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
+            }
+        }
+
         /// <summary>The brand of the in-domain tests; its version made incremental (not AWX), which takes a domain of its own.</summary>
         private static CallConfigurator ConfiguratorInItsOwnDomain(string folder, string pkRoot)
         {
