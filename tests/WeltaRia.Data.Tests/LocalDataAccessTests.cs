@@ -64,11 +64,11 @@ public class LocalDataAccessTests : IDisposable
     }
 
     /// <summary>Opens the brand's local database as the configurator opens each brand (InitializeSingleDataAccess).</summary>
-    private LocalDataAccess Open(ParadigmPlusAppConfig config = null, CentralizedProductFilterRuleSet rules = null)
+    private LocalDataAccess Open(ParadigmPlusAppConfig config = null, CentralizedProductFilterRuleSet rules = null, ClientInfo client = null)
     {
         LocalDataAccess data = new LocalDataAccess();
         data.WorkingPath = m_sDir;
-        data.Initialize(m_sDatabase, null, null, string.Empty, new ClassFactory(), null, null, new ParadigmPerformanceList(),
+        data.Initialize(m_sDatabase, null, null, string.Empty, new ClassFactory(), null, client, new ParadigmPerformanceList(),
             PKDataMethods.PKDLLDataMethod, config ?? new ParadigmPlusAppConfig(string.Empty, m_sDir), 5, new Hashtable(), DateTime.Today, DateTime.Today, false,
             null, new BrandList(), 1, ManufacturerMeasurementTypes.Imperial, ManufacturerMeasurementTypes.Imperial, string.Empty, null, null,
             null, null, null, null, DateTime.Today, null, string.Empty, rules ?? new CentralizedProductFilterRuleSet(), WebConfiguratorContext.Unknown);
@@ -108,6 +108,33 @@ public class LocalDataAccessTests : IDisposable
             Assert.Equal(new[] { "SIDE", "STACK" }, mulling.Answers.ConvertAll(a => a.BackendName));
             Assert.Equal("SIDE", mulling.CurrentAnswer.BackendName);
             Assert.Equal(4f, Assert.Single(windowset.SystemSettings).Value);
+        }
+    }
+
+    [Fact]
+    public void AProductGroupLinkedToALayoutQuestionOfTheWindowSetFiltersThatQuestion()
+    {
+        // A question's link holds its GUID, which 018 reads into the key's first GUID; 140 asks with the question as iObjectID.
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Version6,
+                "ALTER TABLE windowsets ADD COLUMN ShapeID int", "ALTER TABLE windowsets ADD COLUMN ProductTypeID int", "ALTER TABLE windowsets ADD COLUMN SeriesID int",
+                "ALTER TABLE windowsets ADD COLUMN ProductConfigurationID int", "ALTER TABLE windowsets ADD COLUMN BaseProductTypeID int",
+                "ALTER TABLE windowsets ADD COLUMN ObjectTypeID int DEFAULT " + (int)WindowObjectTypes.Windowset,
+                "CREATE TABLE Tree (ID int, Parent int, TokenNodeID int)", "CREATE TABLE WindowsToWindowSets (WID int, WSID int)",
+                "CREATE TABLE windowsetstandards (standardid text, width real, height real, name text, hashvalue text, VisibleInConfigurator int, numberwide int, wsid int)", "CREATE TABLE Inclusions (WindowSetID int, WindowSetIncluded int)",
+                "ALTER TABLE LayoutQuestions ADD COLUMN IncludeInAttributeDisplay int", "ALTER TABLE LayoutAnswers ADD COLUMN InfoLinkURL text",
+                "ALTER TABLE LayoutAnswers ADD COLUMN InfoLinkIconURL text", "ALTER TABLE LayoutAnswers ADD COLUMN InfoLinkToolTipMessage text",
+                "CREATE TABLE TreeToClient (WindowSetID int, AlternateWSName text, TreeID int, AlternateNodeName text, ClientID text)",
+                "CREATE TABLE ProductGroups (ID INTEGER, Name TEXT, IsInclude INTEGER, Type INTEGER, StartQuoteDate DATETIME, StopQuoteDate DATETIME, StartOrderDate DATETIME, StopOrderDate DATETIME, StartShipDate DATETIME, StopShipDate DATETIME)",
+                "CREATE TABLE ProductGroupsToBusinessSegments (ProductGroupID INTEGER, BusinessSegment TEXT)",
+                "CREATE TABLE ProductGroupsToClients (ProductGroupID INTEGER, ClientID TEXT)",
+                "CREATE TABLE ProductGroupLinks (ProductGroupID INTEGER, ObjectIDGuid TEXT, ObjectIDInt INTEGER, LinkType INTEGER, ObjectID2Guid TEXT, ObjectID2Int INTEGER, ObjectID3Guid TEXT, ObjectID3Int INTEGER, ObjectID4Guid TEXT, ObjectID4Int INTEGER, ObjectID5Guid TEXT, ObjectID5Int INTEGER)",
+                "INSERT INTO ProductGroups VALUES (2, 'Retired', 0, 0, '2000-01-01 00:00:00', '2001-01-01 00:00:00', NULL, NULL, NULL, NULL)",
+                "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDGuid, LinkType) VALUES (2, '" + Mulling + "', " + (int)TormeVex.ProductGroups.LinkedObjectsForProductGroups.Question + ")");
+        using (LocalDataAccess data = Open(new ParadigmPlusAppConfig(string.Empty, m_sDir) { UseProductGroupDates = true }, null, new ClientInfo { ClientID = Guid.NewGuid() }))
+        {
+            Question mulling = Assert.Single(((AWindowset)data.GetWindowSet(7)).LayoutQuestions);
+            Assert.Equal(TormeVex.ProductGroups.FilteringTypes.FilteredBecauseOfProductGroupDates, mulling.FilterType);
+            Assert.Equal("Retired", mulling.ActiveProductGroup.Name);
         }
     }
 
@@ -535,11 +562,11 @@ public class LocalDataAccessTests : IDisposable
 
     private class Pricing : AVSAPKLibrary { }
 
-    /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class, the generic grille application and library.</summary>
+    /// <summary>The class factory the program hands in: here the generic window set for every moniker, a new PK library class (no window set set-up), the generic grille application and library.</summary>
     private class ClassFactory : IASIClassFactory, ICloneable
     {
         public object Clone() { return new ClassFactory(); }
-        public object GetObject(string Type, string ID, string Moniker, int BrandID) { return Type == "windowset" ? new Windowset() : Type == "pklibrary" ? new Pricing() : Type == "grilleapp" ? new clsGrilleApp() : (object)null; }
+        public object GetObject(string Type, string ID, string Moniker, int BrandID) { return Type == "windowset" ? new Windowset() : Type == "pklibrary" && Moniker != "WindowsetInitialSetup" ? new Pricing() : Type == "grilleapp" ? new clsGrilleApp() : (object)null; }
         public object GetObject(string Type, string ID, int BrandID) { return null; }
         public object GetObject(string Type, int BrandID, out Exception FailedException) { FailedException = null; return null; }
         public object GetObject(string Type, int BrandID) { return Type == "library" ? new VSALibrary() : null; }

@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 
 namespace TormeVex.ProductGroups
 {
@@ -42,14 +43,16 @@ namespace TormeVex.ProductGroups
         }
 
         /// <summary>
-        /// A key of an object known by other IDs than the forms above give (a series and window set,
-        /// a question GUID in an ID's place): the IDs are kept in their order and make the key.
+        /// A key of an object known by other IDs than the forms above give (a window set and a
+        /// question GUID, a GUID in an ID's place): as 018 reads a product group link, the ints given
+        /// fill ObjectID1 to 3 and the GUIDs ObjectGuid1 and 2, each in their order.
         /// </summary>
         public bool SetData(LinkedObjectsForProductGroups LinkType, object iSeriesID = null, object iWindowsetID = null, object iObjectID = null, object iDimensionID = null, object iAnswerID = null)
         {
-            SetData(LinkType, null, null, null, null, null, true);
-            m_aOtherIDs = new[] { iSeriesID, iWindowsetID, iObjectID, iDimensionID, iAnswerID };
-            return iSeriesID != null || iWindowsetID != null || iObjectID != null || iDimensionID != null || iAnswerID != null;
+            object[] ids = { iSeriesID, iWindowsetID, iObjectID, iDimensionID, iAnswerID };
+            int?[] ints = ids.OfType<int>().Select(i => (int?)i).Concat(new int?[3]).ToArray();
+            Guid?[] guids = ids.OfType<Guid>().Select(g => (Guid?)g).Concat(new Guid?[2]).ToArray();
+            return SetData(LinkType, ints[0], ints[1], ints[2], guids[0], guids[1], false);
         }
 
         /// <summary>A key of the link type alone.</summary>
@@ -58,15 +61,12 @@ namespace TormeVex.ProductGroups
             return SetData(LinkType, null, null, null, null, null, true);
         }
 
-        private object[] m_aOtherIDs = new object[0];
-
         public override bool Equals(object obj)
         {
             ProductGroupKey other = obj as ProductGroupKey;
             return other != null && other.LinkType == LinkType
                 && other.ObjectID1 == ObjectID1 && other.ObjectID2 == ObjectID2 && other.ObjectID3 == ObjectID3
-                && other.ObjectGuid1 == ObjectGuid1 && other.ObjectGuid2 == ObjectGuid2
-                && System.Linq.Enumerable.SequenceEqual(other.m_aOtherIDs, m_aOtherIDs);
+                && other.ObjectGuid1 == ObjectGuid1 && other.ObjectGuid2 == ObjectGuid2;
         }
 
         public override int GetHashCode()
@@ -77,10 +77,6 @@ namespace TormeVex.ProductGroups
             hash = hash * 31 + ObjectID3.GetHashCode();
             hash = hash * 31 + ObjectGuid1.GetHashCode();
             hash = hash * 31 + ObjectGuid2.GetHashCode();
-            foreach (object id in m_aOtherIDs)
-            {
-                hash = hash * 31 + (id == null ? 0 : id.GetHashCode());
-            }
             return hash;
         }
     }
