@@ -54,7 +54,7 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
         [Fact]
         public void InstallationChargesPriceTheChosenPartsWithTheLinesMarginAndQuantity()
         {
-            clsLineItem oLine = new clsLineItem { Quantity = 3, MarkupPct = 20 };
+            clsLineItem oLine = new clsLineItem { Quantity = 3, MarkupPct = 0.2 };
             oLine.InstallationCharges.Add(new Charge { DealerLaborPrice = 30, DealerMaterialPrice = 10, DealerChargeQuantity = 2,
                 DealerChargeType = InstallationChargeTypes.MaterialAndLabor, CustomerChargeType = InstallationChargeTypes.Labor });
 

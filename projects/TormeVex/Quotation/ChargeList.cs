@@ -21,7 +21,7 @@ namespace TormeVex.Quotation
         /// <summary>
         /// Prices every charge for the line, per unit of the line and extended by the line's quantity:
         /// the dealer pays the parts its dealer charge type picks; the customer the parts its customer
-        /// charge type picks, with the line's markup percent as a markup on that dealer price or, for
+        /// charge type picks, with the line's markup fraction (0.25 for 25%) as a markup on that dealer price or, for
         /// MarkupTypes.Margin, as the margin of the customer price. A canceled line prices to nothing
         /// unless IncludeCanceled; RoundToCents rounds each price to two places. The totals are the
         /// same in every user context.
@@ -34,7 +34,7 @@ namespace TormeVex.Quotation
             {
                 return;
             }
-            decimal mMarkup = (decimal)LineItem.MarkupPct / 100m;
+            decimal mMarkup = (decimal)LineItem.MarkupPct;
             foreach (Charge oCharge in this)
             {
                 oCharge.TotalDealerPrice = oCharge.PriceFor(oCharge.DealerChargeType);
