@@ -52,6 +52,22 @@ namespace ZALDETIA.WorkflowProject.Tests
         }
 
         [Fact]
+        public void StartWorkflow_SavesEachDeadlineAsTheBufferDaysPastTheTasksEnd()
+        {
+            m_oServer.Template = new Workflow { WorkflowID = 5, NumberOfDays = 5 };
+            m_oServer.Template.Tasks.AddRange(new[] { Build.Template(1, "Measure", 0, 2), Build.Template(2, "Build", 2, 1) });
+            m_oServer.Template.TaskLinks.Add(new WorkflowLink { ParentID = 1, ChildID = 2 });
+            clsQuotation quote = Build.Quote(false);
+
+            Assert.Null(Helper().StartWorkflow(quote, null));
+
+            // Build, the last task, is due on the workflow's last day (4), two days past its end;
+            // 173 saves the deadline as those buffer days.
+            QuoteTask build = m_oServer.Saved[quote.QuotationID].Tasks[2];
+            Assert.Equal(new[] { 2, 4, 2 }, new[] { build.EndDay, build.DeadlineDay, build.BufferDays });
+        }
+
+        [Fact]
         public void StartWorkflow_WithoutAFittingWorkflow_SavesNothing()
         {
             clsQuotation quote = Build.Quote(false);

@@ -88,7 +88,13 @@ namespace TormeVex
         public int Length { get; set; }
         public int UnavailableDays { get; set; }
         public int BufferDays { get; set; }
-        public int DeadlineDay { get; set; }
+
+        /// <summary>The last day the task may take, buffer days included: the server keeps it as BufferDays (083's quote task).</summary>
+        public int DeadlineDay
+        {
+            get { return EndDay + BufferDays; }
+            set { BufferDays = value - EndDay; }
+        }
         public int Row { get; set; }
         public bool Required { get; set; }
         public bool EmailGroup { get; set; }
