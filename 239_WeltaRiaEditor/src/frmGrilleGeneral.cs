@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Windows.Forms;
 
 using TormeVex;
@@ -96,7 +97,7 @@ namespace WeltaRiaEditor
     {
       cboGrilleTypeStopType.Items.Clear();
       cboGrillePatternStopType.Items.Clear();
-      foreach( StopTypeEnum CurrentValue in Enum.GetValues( typeof( StopTypeEnum ) ) )
+      foreach( StopTypeEnum CurrentValue in Enum.GetValues( typeof( StopTypeEnum ) ).Cast<StopTypeEnum>().Distinct() )
       {
         // One wrapper instance is shared by both combo boxes.
         EnumUIWrapper<StopTypeEnum> wrapper = new EnumUIWrapper<StopTypeEnum>( CurrentValue, Strings.ResourceManager );

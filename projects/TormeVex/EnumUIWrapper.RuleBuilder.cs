@@ -32,6 +32,18 @@ namespace TormeVex
             return wrapper.Value;
         }
 
+        /// <summary>Two wrappers of one value are one list item (a list selects a new wrapper of a stored value).</summary>
+        public override bool Equals(object obj)
+        {
+            EnumUIWrapper<T> other = obj as EnumUIWrapper<T>;
+            return other != null && Value.Equals(other.Value);
+        }
+
+        public override int GetHashCode()
+        {
+            return Value.GetHashCode();
+        }
+
         public override string ToString()
         {
             string text = m_oResources == null ? null : m_oResources.GetString(typeof(T).Name + "_" + Value);

@@ -216,5 +216,26 @@ namespace WeltaRiaEditor.Screens.Tests
             Assert.Equal(new object[] { "White", "C1", 2 }, shown);
             Assert.Equal(new[] { $"DeleteQuestionExtraValues({Guid.Empty}, {QuestionExtraFieldType.MullType}, 0)", $"AddEditQuestionExtraValues({Guid.Empty}, {QuestionExtraFieldType.MullType}, Code, C1, 0)" }, dataAccess.Calls);
         }
+
+        [Fact]
+        public void GrillesGeneralShowsEachQuestionsStopTypeOnceAndSavesIt()
+        {
+            var dataAccess = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetGrilleQuestion"] = new System.Collections.Generic.List<GrilleQuestionClass>
+            {
+                new GrilleQuestionClass { ID = 1, UnansweredStopType = TormeVex.StopTypeEnum.e_HardStop, MarketingText = "" },
+                new GrilleQuestionClass { ID = 2, UnansweredStopType = TormeVex.StopTypeEnum.NOSTOP, MarketingText = "" }
+            };
+            var ao = WeltaRiaEditor.Tests.EditorMemory.Editor(dataAccess);
+            using (var form = new frmGrilleGeneral(ao))
+            {
+                form.Show();
+                var stopTypes = (ComboBox)form.Controls.Find("cboGrilleTypeStopType", true)[0];
+                Assert.Equal(9, stopTypes.Items.Count);
+                ((Button)form.Controls.Find("btnSave", true)[0]).PerformClick();
+                var saved = dataAccess.Calls.Where(c => c.MethodName == "EditGrilleQuestion").Select(c => ((GrilleQuestionClass)c.Args[0]).UnansweredStopType);
+                Assert.Equal(new[] { TormeVex.StopTypeEnum.e_HardStop, TormeVex.StopTypeEnum.NOSTOP }, saved.ToArray());
+            }
+        }
     }
 }
