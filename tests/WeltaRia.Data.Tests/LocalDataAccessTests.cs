@@ -111,10 +111,9 @@ public class LocalDataAccessTests : IDisposable
         }
     }
 
-    [Fact]
-    public void AProductGroupLinkedToALayoutQuestionOfTheWindowSetFiltersThatQuestion()
+    /// <summary>Opens the database with product group 2, 'Retired', ended in 2001, tied by the given ProductGroupLinks rows.</summary>
+    private LocalDataAccess OpenWithARetiredProductGroup(params string[] links)
     {
-        // A question's link holds its GUID, which 018 reads into the key's first GUID; 140 asks with the question as iObjectID.
         Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Version6,
                 "ALTER TABLE windowsets ADD COLUMN ShapeID int", "ALTER TABLE windowsets ADD COLUMN ProductTypeID int", "ALTER TABLE windowsets ADD COLUMN SeriesID int",
                 "ALTER TABLE windowsets ADD COLUMN ProductConfigurationID int", "ALTER TABLE windowsets ADD COLUMN BaseProductTypeID int",
@@ -128,13 +127,35 @@ public class LocalDataAccessTests : IDisposable
                 "CREATE TABLE ProductGroupsToBusinessSegments (ProductGroupID INTEGER, BusinessSegment TEXT)",
                 "CREATE TABLE ProductGroupsToClients (ProductGroupID INTEGER, ClientID TEXT)",
                 "CREATE TABLE ProductGroupLinks (ProductGroupID INTEGER, ObjectIDGuid TEXT, ObjectIDInt INTEGER, LinkType INTEGER, ObjectID2Guid TEXT, ObjectID2Int INTEGER, ObjectID3Guid TEXT, ObjectID3Int INTEGER, ObjectID4Guid TEXT, ObjectID4Int INTEGER, ObjectID5Guid TEXT, ObjectID5Int INTEGER)",
-                "INSERT INTO ProductGroups VALUES (2, 'Retired', 0, 0, '2000-01-01 00:00:00', '2001-01-01 00:00:00', NULL, NULL, NULL, NULL)",
-                "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDGuid, LinkType) VALUES (2, '" + Mulling + "', " + (int)TormeVex.ProductGroups.LinkedObjectsForProductGroups.Question + ")");
-        using (LocalDataAccess data = Open(new ParadigmPlusAppConfig(string.Empty, m_sDir) { UseProductGroupDates = true }, null, new ClientInfo { ClientID = Guid.NewGuid() }))
+                "INSERT INTO ProductGroups VALUES (2, 'Retired', 0, 0, '2000-01-01 00:00:00', '2001-01-01 00:00:00', NULL, NULL, NULL, NULL)");
+        Execute(links);
+        return Open(new ParadigmPlusAppConfig(string.Empty, m_sDir) { UseProductGroupDates = true }, null, new ClientInfo { ClientID = Guid.NewGuid() });
+    }
+
+    [Fact]
+    public void AProductGroupLinkedToALayoutQuestionOfTheWindowSetFiltersThatQuestion()
+    {
+        // A question's link holds its GUID, which 018 reads into the key's first GUID; 140 asks with the question as iObjectID.
+        using (LocalDataAccess data = OpenWithARetiredProductGroup("INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDGuid, LinkType) VALUES (2, '" + Mulling + "', " + (int)TormeVex.ProductGroups.LinkedObjectsForProductGroups.Question + ")"))
         {
             Question mulling = Assert.Single(((AWindowset)data.GetWindowSet(7)).LayoutQuestions);
             Assert.Equal(TormeVex.ProductGroups.FilteringTypes.FilteredBecauseOfProductGroupDates, mulling.FilterType);
             Assert.Equal("Retired", mulling.ActiveProductGroup.Name);
+        }
+    }
+
+    [Fact]
+    public void AProductGroupLinkedToALayoutQuestionAndAnswerInThisWindowSetFiltersThem()
+    {
+        // A link within a window set holds the window set's number, then the question's and the answer's GUIDs.
+        using (LocalDataAccess data = OpenWithARetiredProductGroup(
+            "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, ObjectID2Guid, LinkType) VALUES (2, 7, '" + Mulling + "', " + (int)TormeVex.ProductGroups.LinkedObjectsForProductGroups.WSIDtoLayoutQ + ")",
+            "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, ObjectID2Guid, ObjectID3Guid, LinkType) SELECT 2, 7, '" + Mulling + "', AnswerID, " + (int)TormeVex.ProductGroups.LinkedObjectsForProductGroups.WSIDtoLayoutQtoLayoutA + " FROM LayoutAnswers WHERE BackendName = 'STACK'"))
+        {
+            Question mulling = Assert.Single(((AWindowset)data.GetWindowSet(7)).LayoutQuestions);
+            Assert.Equal(TormeVex.ProductGroups.FilteringTypes.FilteredBecauseOfProductGroupDates, mulling.FilterType);
+            Assert.Equal(TormeVex.ProductGroups.FilteringTypes.None, mulling.Answers[0].FilterType);
+            Assert.Equal(TormeVex.ProductGroups.FilteringTypes.FilteredBecauseOfProductGroupDates, mulling.Answers[1].FilterType);
         }
     }
 

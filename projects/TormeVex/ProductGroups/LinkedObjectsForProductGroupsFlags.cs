@@ -141,17 +141,18 @@ namespace TormeVex.ProductGroups
         public static readonly LinkedObjectsForProductGroupsFlags GrilleAppQuestionAnswer = Bit(108);
         public static readonly LinkedObjectsForProductGroupsFlags Windowsets = Bit(109);
         public static readonly LinkedObjectsForProductGroupsFlags DimensionsInSeries = Bit(110);
-        public static readonly LinkedObjectsForProductGroupsFlags DimensionInWindowsetBOM1 = Bit(111);
-        public static readonly LinkedObjectsForProductGroupsFlags DimensionInWindowsetBOM2 = Bit(112);
-        public static readonly LinkedObjectsForProductGroupsFlags AnswerInWindowsetBOM1 = Bit(113);
-        public static readonly LinkedObjectsForProductGroupsFlags AnswerInWindowsetBOM2 = Bit(114);
+        // The flags of 140's window set link names (as in LinkedObjectsForProductGroups) and of its MullOption key.
+        public static readonly LinkedObjectsForProductGroupsFlags DimensionInWindowsetBOM1 = WSIDtoDim;
+        public static readonly LinkedObjectsForProductGroupsFlags DimensionInWindowsetBOM2 = WSIDtoLayoutQ;
+        public static readonly LinkedObjectsForProductGroupsFlags AnswerInWindowsetBOM1 = WSIDtoDimtoDimAns;
+        public static readonly LinkedObjectsForProductGroupsFlags AnswerInWindowsetBOM2 = WSIDtoLayoutQtoLayoutA;
         public static readonly LinkedObjectsForProductGroupsFlags QuestionAnswer = Bit(115);
         public static readonly LinkedObjectsForProductGroupsFlags LayoutQuestionBOM1 = Bit(116);
         public static readonly LinkedObjectsForProductGroupsFlags LayoutQuestionAnswerBOM1 = Bit(117);
         public static readonly LinkedObjectsForProductGroupsFlags LayoutQuestionAnswer = Bit(118);
-        public static readonly LinkedObjectsForProductGroupsFlags WindowMullOption = Bit(119);
-        public static readonly LinkedObjectsForProductGroupsFlags WindowMullVerticalOption = Bit(120);
-        public static readonly LinkedObjectsForProductGroupsFlags WindowMullHorizontalOption = Bit(121);
+        public static readonly LinkedObjectsForProductGroupsFlags WindowMullOption = MullOption;
+        public static readonly LinkedObjectsForProductGroupsFlags WindowMullVerticalOption = WSIDToMullV;
+        public static readonly LinkedObjectsForProductGroupsFlags WindowMullHorizontalOption = WSIDToMullH;
         public static readonly LinkedObjectsForProductGroupsFlags MullVerticalAllObjects = Bit(122);
         public static readonly LinkedObjectsForProductGroupsFlags MullVerticalAllAnswers = Bit(123);
         public static readonly LinkedObjectsForProductGroupsFlags MullHorizontalAllObjects = Bit(124);
