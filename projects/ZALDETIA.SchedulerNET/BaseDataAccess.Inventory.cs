@@ -59,14 +59,15 @@ namespace ZALDETIA.SchedulerNET
             return FillList<VendorPart>(Query("GetVendorsForPart", "@ItemMasterID", ItemMasterID));
         }
 
-        /// <summary>Saves the changed rows of the vendor lead times by location.</summary>
+        /// <summary>Saves the changed rows of the vendor lead times by location (229's table: a vendor part is its vendor and item).</summary>
         public virtual void SaveVendorPartLocations(DataTable LeadTimes)
         {
             DataTable changes = LeadTimes.GetChanges(DataRowState.Added | DataRowState.Modified);
             if (changes != null)
             {
                 foreach (DataRow row in changes.Rows)
-                    Execute("SaveVendorPartLocation", "@VendorPartID", row["VendorPartID"], "@BranchID", row["BranchID"], "@LeadTime", row["LeadTime"]);
+                    Execute("SaveVendorPartLocation", "@VendorID", row["VendorID"], "@ItemMasterID", row["ItemMasterID"], "@BranchID", row["BranchID"],
+                        "@LeadTime", row["LeadTime"], "@PurchaseOrderGroupingMethod", row["PurchaseOrderGroupingMethod"]);
             }
             LeadTimes.AcceptChanges();
         }

@@ -207,6 +207,29 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
         }
 
+        private class VendorsOfAPart : BaseDataAccess
+        {
+            public override List<VendorPart> GetVendorsForPart(int ItemMasterID)
+            {
+                return new List<VendorPart> { new VendorPart { VendorID = 7, VendorName = "Acme Glass", ItemID = ItemMasterID } };
+            }
+
+            public override void SaveItemLocationDefaultVendor(ItemLocation Location) { }
+
+            // A row's values are read before the call asks for the server: none here.
+            public override System.Data.SqlClient.SqlConnection GetFENMEROConn() { throw new InvalidOperationException("no server"); }
+        }
+
+        [Fact]
+        public void TheVendorLeadTimesOfALocationAreSavedFromTheFormsTable()
+        {
+            using (FormEditLocationVendors form = new FormEditLocationVendors(new InventoryItem { ItemID = 3 }, new ItemLocation { BranchID = 2 }, new VendorsOfAPart(), null, null))
+            {
+                // Each row is read by the form's own columns (it read a VendorPartID the table has not).
+                Assert.Throws<InvalidOperationException>(() => form.Save());
+            }
+        }
+
         [Fact]
         public void AJournalOfTheLastMonthAsksTheServerWithoutDates()
         {
