@@ -65,6 +65,9 @@ namespace TormeVex
             if (tolerance <= 0)
                 tolerance = 1;
             double steps = value / tolerance;
+            // A value within five decimals of a multiple is on it (a price or size held in a single sits a hair off).
+            if (EqualWithinFiveDecimals(Math.Round(steps) * tolerance, value))
+                steps = Math.Round(steps);
             double rounded;
             switch (direction == RoundDirection.Away ? (steps < 0 ? -1 : 1) : Towards(direction))
             {

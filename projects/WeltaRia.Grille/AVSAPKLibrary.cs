@@ -19,6 +19,9 @@ namespace WeltaRia
             if (Tolerance <= 0)
                 Tolerance = 1;
             double steps = Value / Tolerance;
+            // A value within five decimals of a multiple is on it (a price held in a single sits a hair off).
+            if (TormeVex.GeneralMath.EqualWithinFiveDecimals(Math.Round(steps) * Tolerance, Value))
+                steps = Math.Round(steps);
             string name = Direction.ToString().ToLowerInvariant();
             double rounded;
             if (name == "up" || name == "roundup" || name == "ralwaysup" || name == "kup" || (name.StartsWith("away") && steps > 0))

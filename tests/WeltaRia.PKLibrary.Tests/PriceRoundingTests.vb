@@ -38,7 +38,7 @@ Public Class PriceRoundingTests
         Using database As New LocalDatabase(
                 "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
                 "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
-                "INSERT INTO AttrPricing VALUES (435, 'Yes', '-', '-', 2, NULL)")
+                "INSERT INTO AttrPricing VALUES (435, 'Yes', '-', '-', 1.1, NULL)")
             Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1016", "Pricing_JK_2021", 0), WeltaRia.PKLibrary.Pricing_JK_2021)
             DirectCast(pricing, AVSAObject).DataAccess = database.Open()
             Dim unit As New Window With {.ParentWrapping = New VSAWrapping}
@@ -51,8 +51,12 @@ Public Class PriceRoundingTests
             trim.Questions.Add(New Question With {.BackendName = "Wide Blind Stop", .QuestionType = QuestionTypes.Standard_Question, .CurrentAnswer = New Answer With {.BackendName = "Yes"}})
             unit.ParentWrapping.QuestionGroups.Add(trim)
 
-            ' (37 + 60 * 2) / 12 is 13.08 ft at 2.00, 26.16, rounded up to 0.05: 26.20.
-            Assert.Equal(26.2F, pricing.CustomValue("ReturnWideBlindStopPrice", New VSACommon, unit), 4)
+            ' (37 + 60 * 2) / 12 is 13.08 ft at 1.10, 14.39, rounded up to 0.05: 14.40.
+            Assert.Equal(14.4F, pricing.CustomValue("ReturnWideBlindStopPrice", New VSACommon, unit), 4)
+
+            ' (24 + 60 * 2) / 12 is 12 ft at 1.10, 13.20 (a single a hair above): already on the 0.05, it stays.
+            DirectCast(unit, AWindow).Width = 24
+            Assert.Equal(13.2F, pricing.CustomValue("ReturnWideBlindStopPrice", New VSACommon, unit), 4)
         End Using
     End Sub
 
