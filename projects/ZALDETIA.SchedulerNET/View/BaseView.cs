@@ -538,8 +538,8 @@ namespace ZALDETIA.View
 
         /// <summary>
         /// Whether the item's values pass the columns' filters. Each filter is a clause on the
-        /// column's value ("= 'A'", "&lt;&gt; 5", "&gt;= 10", "LIKE 'AB%'"); a column's clauses and the
-        /// columns themselves are joined by each column's FilterOperand (And, Or).
+        /// column's value ("= 'A'", "&lt;&gt; 5", "&gt;= 10", "LIKE 'AB%'", "IS NULL") or the AND/OR that
+        /// joins a column's clauses; the columns are joined by each column's FilterOperand (And, Or).
         /// </summary>
         public bool DoesViewItemMatchFilter(ViewItem oViewItem)
         {
@@ -550,9 +550,15 @@ namespace ZALDETIA.View
                 if (field.Filters.Count == 0)
                     continue;
                 string value = i < oViewItem.Fields.Count ? oViewItem.Fields[i].Value : string.Empty;
-                bool fieldMatch = field.FilterOperand == FilterOperands.Or
-                    ? field.Filters.Any(f => ViewFilterClause.Matches(f, value, field.ColumnType))
-                    : field.Filters.All(f => ViewFilterClause.Matches(f, value, field.ColumnType));
+                // the clauses are joined by the AND/OR entries between them, as 288's GenerateFilterClause joins them (AND first)
+                bool fieldMatch = false, clausesMatch = true;
+                foreach (string filter in field.Filters)
+                {
+                    string joiner = filter.Trim().ToUpperInvariant();
+                    if (joiner == "OR") { fieldMatch |= clausesMatch; clausesMatch = true; }
+                    else if (joiner != "AND") clausesMatch &= ViewFilterClause.Matches(filter, value, field.ColumnType);
+                }
+                fieldMatch |= clausesMatch;
                 if (result == null)
                     result = fieldMatch;
                 else if (field.FilterOperand == FilterOperands.Or)

@@ -6,12 +6,12 @@ namespace ZALDETIA.View
 {
     /// <summary>
     /// Evaluates one filter clause of a view column against a row's value: an operator (=, &lt;&gt;,
-    /// &lt;, &gt;, &lt;=, &gt;=, LIKE, NOT LIKE) and a literal, quoted or not ("= 'A'", "&gt;= 10",
+    /// &lt;, &gt;, &lt;=, &gt;=, LIKE, NOT LIKE, IS NULL) and a literal, quoted or not ("= 'A'", "&gt;= 10",
     /// "LIKE 'AB%'"). Values compare as the column's type.
     /// </summary>
     public static class ViewFilterClause
     {
-        private static readonly Regex Clause = new Regex(@"^\s*(NOT\s+LIKE|LIKE|<>|!=|<=|>=|=|<|>)\s*(.*?)\s*$", RegexOptions.IgnoreCase);
+        private static readonly Regex Clause = new Regex(@"^\s*(NOT\s+LIKE|LIKE|IS|<>|!=|<=|>=|=|<|>)\s*(.*?)\s*$", RegexOptions.IgnoreCase);
 
         public static bool Matches(string clause, string value, Type columnType)
         {
@@ -31,6 +31,8 @@ namespace ZALDETIA.View
                 return op == "LIKE" ? like : !like;
             }
 
+            if (op == "IS")
+                return value.Length == 0;
             int result = SortByViewColumn.CompareValues(value, literal, columnType);
             switch (op)
             {
