@@ -33,5 +33,17 @@ namespace WeltaRia.Grille.Tests
             config.LoadConfigurationFile(-1);
             Assert.False(config.HideCustomItemButton);
         }
+
+        [Fact]
+        public void TheCacheExclusionListOfTheConfigurationTakesThePKTypesItFlags()
+        {
+            Directory.CreateDirectory(m_sDir);
+            new Encryption().Encrypt("<configurator><config PKCacheExclusionList=\"Window, GrilleApp\" /></configurator>", Path.Combine(m_sDir, "configurator.config.enc"));
+            File.WriteAllText(Path.Combine(m_sDir, "configuratorIP.config"), "<configurator><config /></configurator>");
+
+            ParadigmPlusAppConfig config = new ParadigmPlusAppConfig(string.Empty, m_sDir);
+
+            Assert.Equal(new[] { TormeVex.PKDLLTypes.Window, TormeVex.PKDLLTypes.GrilleApp }, config.PKCacheExclusion.ToArray());
+        }
     }
 }
