@@ -27,7 +27,7 @@ namespace WeltaRia.BusinessLogic.Tests
 
             var lim = ConfigurationSessionHelper.InitializeNextLIM(null, ConfigurationSessionContexts.NewLine, configInfo, null,
                 out var wasBooked, out var status, "Quote", out var topInfo);
-            Assert.Equal(30 + clsQuotation.LineNumberSeed, lim.Number);
+            Assert.Equal(31, lim.Number);
             Assert.False(wasBooked);
             Assert.Equal(SpecialOrderStatus.None, status);
             Assert.Equal(string.Empty, topInfo);

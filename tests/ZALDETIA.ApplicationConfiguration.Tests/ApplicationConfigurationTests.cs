@@ -88,7 +88,7 @@ namespace ZALDETIA.ApplicationConfiguration.Tests
             {
                 Load("<configuration />", "<configuration><config LineNumberSeed=\"100\" /></configuration>");
 
-                Assert.Equal(100, new TormeVex.Quotation.clsQuotation().NextLineItemNumber);
+                Assert.Equal(100, TormeVex.Quotation.clsQuotation.LineNumberSeed);
             }
             finally
             {

@@ -163,6 +163,34 @@ namespace ZALDETIA.CallOldParadigm.Tests
             }
         }
 
+        /// <summary>A new line's units are numbered on from the units of the quote's lines (016 hands the configurator the quote's next line item number).</summary>
+        [Fact]
+        public void ANewLinesUnitsAreNumberedAfterTheQuotesUnits()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            try
+            {
+                TormeVex.Quotation.clsQuotation quote = new TormeVex.Quotation.clsQuotation();
+                TormeVex.Quotation.clsLineItemMaster first = new TormeVex.Quotation.clsLineItemMaster(1);
+                first.LineItems.Add(new TormeVex.Quotation.clsLineItem { Number = 1 });
+                first.LineItems.Add(new TormeVex.Quotation.clsLineItem { Number = 2 });
+                quote.LineItemMasters.Add(first);
+                CallConfigurator callConfigurator = ConfiguratorOverABrand(folder, pkRoot);
+                typeof(CallConfigurator).GetField("m_oQuote", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).SetValue(callConfigurator, quote);
+                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(2), WindowSetID = 7 };
+                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
+                Assert.Equal(3, parameters.LineItemMaster.LineItems[0].Number);
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
+            }
+        }
+
         [Fact]
         public void TheConfiguratorsDataAccessReadsTheLeadTimeCodesOfTheClientFoldersLocalDatabase()
         {

@@ -14,10 +14,10 @@ namespace TormeVex.Quotation
         /// <summary>The step between the numbers of consecutive lines.</summary>
         public static int LineNumberSeed { get; set; } = 10;
 
-        /// <summary>The number the next line gets: one step past the highest.</summary>
+        /// <summary>The number the next line item (unit) gets: one past the highest of the quote's line items, 1 with none (as 016 and 172 read it).</summary>
         public int NextLineItemNumber
         {
-            get { return LineItemMasters.Count == 0 ? LineNumberSeed : LineItemMasters.Max(master => master.Number) + LineNumberSeed; }
+            get { return LineItemMasters.Select(master => master.GreatestMinorNumber).DefaultIfEmpty(0).Max() + 1; }
         }
 
         /// <summary>The brands lines of this quote may be made of; null for all (as the configurator reads it).</summary>

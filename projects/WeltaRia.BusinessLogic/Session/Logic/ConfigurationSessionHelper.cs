@@ -54,7 +54,7 @@ namespace WeltaRia.BusinessLogic
             {
                 var number = configInfo.OutputLineItemMasters.Count > 0
                     ? GetBaseNumberForNewLine(configInfo)
-                    : configInfo.Quote != null ? configInfo.Quote.NextLineItemNumber : clsQuotation.LineNumberSeed;
+                    : configInfo.Quote != null ? configInfo.Quote.NextLineItemMasterNumber : clsQuotation.LineNumberSeed;
                 lim = new clsLineItemMaster(number);
             }
 
