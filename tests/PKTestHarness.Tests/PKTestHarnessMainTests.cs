@@ -187,6 +187,22 @@ namespace PKTestHarness.Tests
         }
 
         [Fact]
+        public void TheHarnessOptionsAllShowInTheirPanel()
+        {
+            MakeClientFolder();
+            PKToolsConfig config;
+            clsApplicationObject appObject;
+            Assert.True(PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKTestHarness, null, "", "", "", "", "", out config, out appObject));
+            using (FormNewTestHarness form = new FormNewTestHarness(config, appObject, null, default(ZALDETIA.PKTesting.TestHarnessExecutionMode), null))
+            {
+                form.Show();
+                Control options = form.Controls.Find("tableLayoutPanelMainOptions", true)[0];
+                // The seven rows of options (user, client, price book, brand, PK, database, data access) fit the top panel.
+                Assert.Equal(new string[0], options.Controls.Cast<Control>().Where(c => c.Bottom > options.ClientSize.Height).Select(c => c.Name).ToArray());
+            }
+        }
+
+        [Fact]
         public void ALineFromATestCaseIsRefusedOverTheLocalDatabase()
         {
             MakeClientFolder();
