@@ -151,10 +151,8 @@ namespace WeltaRiaEditor.Data
         /// </summary>
         private int SaveGrilleRecord(int id, string sql, string idParameter, Action<SqlCommand> fill, Action<SqlCommand, int> after)
         {
-            using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
+            InTransaction((conn, tran) =>
             {
-                conn.Open();
-                using (SqlTransaction tran = conn.BeginTransaction())
                 using (SqlCommand cmd = new SqlCommand(sql, conn, tran))
                 {
                     cmd.Parameters.Add(new SqlParameter(idParameter, SqlDbType.Int) { Value = id, Direction = ParameterDirection.InputOutput });
@@ -163,19 +161,16 @@ namespace WeltaRiaEditor.Data
                     id = Convert.ToInt32(cmd.Parameters[idParameter].Value);
                     cmd.Parameters.Clear();
                     after?.Invoke(cmd, id);
-                    tran.Commit();
                 }
-            }
+            });
             return id;
         }
 
         /// <summary>The statements, each over @ID, in one transaction.</summary>
         private void DeleteGrilleRecord(int id, params string[] statements)
         {
-            using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
+            InTransaction((conn, tran) =>
             {
-                conn.Open();
-                using (SqlTransaction tran = conn.BeginTransaction())
                 using (SqlCommand cmd = new SqlCommand("", conn, tran))
                 {
                     cmd.Parameters.AddWithValue("@ID", id);
@@ -184,9 +179,8 @@ namespace WeltaRiaEditor.Data
                         cmd.CommandText = statement;
                         cmd.ExecuteNonQuery();
                     }
-                    tran.Commit();
                 }
-            }
+            });
         }
 
         private static float GrilleFloat(object value)
