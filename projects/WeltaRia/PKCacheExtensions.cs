@@ -36,17 +36,17 @@ namespace WeltaRia
 
         public static void AddWindowClass(this Dictionary<int, PKCachedData> brandCache, int brandID, int id, int mruNumber, AWindow window)
         {
-            Brand(brandCache, brandID).WindowCacheClass[id] = new WindowCacheInfo(window, window.GetType().Assembly, mruNumber, id, brandID);
+            Fill(Brand(brandCache, brandID).WindowCacheClass, id, mruNumber, window, () => new WindowCacheInfo(window, window.GetType().Assembly, mruNumber, id, brandID)).Window = window;
         }
 
         public static void AddGrilleAppClass(this Dictionary<int, PKCachedData> brandCache, int brandID, int id, int mruNumber, AGrilleApp grilleApp)
         {
-            Brand(brandCache, brandID).GrilleAppCacheClass[id] = new GrilleAppCacheInfo(grilleApp, grilleApp.GetType().Assembly, mruNumber, id, brandID);
+            Fill(Brand(brandCache, brandID).GrilleAppCacheClass, id, mruNumber, grilleApp, () => new GrilleAppCacheInfo(grilleApp, grilleApp.GetType().Assembly, mruNumber, id, brandID)).GrilleApp = grilleApp;
         }
 
         public static void AddGrillePatternClass(this Dictionary<int, PKCachedData> brandCache, int brandID, int id, int mruNumber, AGrillePattern grillePattern)
         {
-            Brand(brandCache, brandID).GrillePatternCacheClass[id] = new GrillePatternCacheInfo(grillePattern, grillePattern.GetType().Assembly, mruNumber, id, brandID);
+            Fill(Brand(brandCache, brandID).GrillePatternCacheClass, id, mruNumber, grillePattern, () => new GrillePatternCacheInfo(grillePattern, grillePattern.GetType().Assembly, mruNumber, id, brandID)).GrillePattern = grillePattern;
         }
 
         public static void AddPKLibraryClass(this Dictionary<int, PKCachedData> brandCache, int brandID, int id, string className, int mruNumber, AVSAPKLibrary library)
@@ -78,6 +78,22 @@ namespace WeltaRia
         public static void AddWrappingClass(this Dictionary<int, PKCachedData> brandCache, int brandID, int id, AVSAWrapping wrapping)
         {
             Brand(brandCache, brandID).WrappingCacheClass[id] = wrapping;
+        }
+
+        /// <summary>
+        /// The entry of the ID: one listed already (the class factory's, from the use records the harness
+        /// saves) is filled in place and keeps its MRU number when handed -1, as the data access's cache
+        /// pass hands it, so the records stay the entries a hit stamps and an eviction removes; else a new one.
+        /// </summary>
+        private static T Fill<T>(Dictionary<int, T> classes, int id, int mruNumber, object cached, System.Func<T> create) where T : CachedObjectMRUAssembly
+        {
+            T info;
+            if (!classes.TryGetValue(id, out info))
+                return classes[id] = create();
+            info.Assembly = cached.GetType().Assembly;
+            if (mruNumber != -1)
+                info.MRUNumber = mruNumber;
+            return info;
         }
 
         private static PKCachedData Brand(Dictionary<int, PKCachedData> brandCache, int brandID)

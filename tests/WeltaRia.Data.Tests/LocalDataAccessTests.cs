@@ -376,6 +376,34 @@ public class LocalDataAccessTests : IDisposable
     }
 
     [Fact]
+    public void AGrilleAppOfTheUseRecordsKeepsItsRecordThroughTheCachePassAndItsUseIsRecorded()
+    {
+        Execute("CREATE TABLE GrilleApp (GAI int, DisplayName text, BarThickness real, ExteriorOffset real, InteriorOffset real, InternalOffset real, LightSpeedOffsetHead real, LightSpeedOffsetSide real, MinDistance real, TDL int, Moniker text, GrilleAppOrder int)",
+                "INSERT INTO GrilleApp VALUES (5, 'Colonial', 0.75, 0, 0, 0, 0, 0, 1, 0, 'GA5', 1)",
+                "CREATE TABLE GrilleAppToQuestion (GAI int, QuestionID text)",
+                "CREATE TABLE GrilleAppQuestion (QuestionID text, QuestionType int, uomConversion int, DisplayName text, Visible int, BackendName text, QuestionOrder int)");
+        using (LocalDataAccess data = Open())
+        {
+            // A limited cache as the class factory leaves it: grille app 5 of the use records (PKCacheMRU.dat), its assembly loaded, one entry in its brand's cache and the records.
+            PKDataCache cache = new PKDataCache(PKCacheLogLevels.None) { GrilleAppLimit = 1, CurrentGrilleAppMRUNumber = 10 };
+            GrilleAppCacheInfo record = new GrilleAppCacheInfo(new CachedObjectMRU { ID = 5, BrandID = data.CurrentBrandID, MRUNumber = 9 }) { Assembly = typeof(clsGrilleApp).Assembly };
+            cache.AllCachedGrilleApps.Add(record);
+            cache.BrandCache.Add(data.CurrentBrandID, new PKCachedData());
+            cache.BrandCache[data.CurrentBrandID].GrilleAppCacheClass.Add(5, record);
+            PKDLLInfoByVersionList dlls = new PKDLLInfoByVersionList { new PKDLLInfoByVersion { PKDLLType = PKDLLTypes.GrilleApp, ID = 5, BrandID = data.CurrentBrandID, BaseDLLName = "GA5.dll" } };
+
+            data.GeneratePKCache(cache, new System.Collections.Generic.List<PKDLLTypes>(), dlls, new System.Collections.Generic.List<int>());
+            data.PKDataCache = cache;
+            Assert.Equal(9, cache.BrandCache[data.CurrentBrandID].GrilleAppCacheClass[5].MRUNumber);
+            data.GetGrilleApp(5);
+
+            // The record the harness saves on closing is the entry the hit stamped (it kept 9 where the pass had put another entry in its place).
+            Assert.Equal(10, Assert.Single(cache.AllCachedGrilleApps).MRUNumber);
+            Assert.Equal("Colonial", record.GrilleApp.DisplayName);
+        }
+    }
+
+    [Fact]
     public void AWindowSetsLimitationsAreItsSeriesAndTheWildcardRowsForItsUserType()
     {
         Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.ZaldetiaSchemaV5_0_443_11,
