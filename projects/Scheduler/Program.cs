@@ -81,9 +81,12 @@ namespace ZALDETIA.SchedulerNET
             appObject.User = new clsUser { UserName = loginData.UserName, Password = loginData.Password };
             appObject.RemoteDataAccess = new ZALDETIA.RemoteDataAccess.RemoteDataAccess(appObject.AppConfig, appObject.User);
             ReturnCodes signIn;
+            TormeVex.GroupList groups = new TormeVex.GroupList();
             try
             {
                 signIn = appObject.RemoteDataAccess.FillUserClass();
+                if (signIn == ReturnCodes.SUCCESSFUL)
+                    signIn = appObject.RemoteDataAccess.FillGroupsClass(ref groups, appObject.User.UserID, null);
             }
             catch (Exception ex)
             {
@@ -91,6 +94,9 @@ namespace ZALDETIA.SchedulerNET
             }
             if (signIn != ReturnCodes.SUCCESSFUL)
                 return "The user name or password is not valid (" + signIn + ").";
+            // The user's own settings are kept as its differences from its group's (029), so its rights are its group's with its own merged over them (as 155 signs in).
+            if (groups.Count > 0)
+                appObject.User.SecurityXML = new TormeVex.XMLMerger(groups[0].SecurityXML, appObject.User.SecurityXML).MergeXML();
 
             BaseDataAccess dataAccess = CreateDataAccess(config);
             dataAccess.Initialize(config.BraberenConnectionString, config.SchedulerConnectionString, config.ParadigmPlusConnectionString,

@@ -61,6 +61,20 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void TheUserSignsInWithTheRightsOfItsGroup()
+        {
+            File.WriteAllText(Path.Combine(m_sData, "Users.xml"), "<Users><User Name=\"planner\" Password=\"secret\" ID=\"" + Guid.NewGuid()
+                + "\"><Group Name=\"Inventory\"><ZALDETIASecurity><MPTrackPointMassMaintenance value=\"1\" /></ZALDETIASecurity></Group></User></Users>");
+            new Encryption().Encrypt("<scheduler><config ProgrammingPointAssembly=\"ZALDETIA.SchedulerNET\" TrackPointMassMaintenance=\"true\" /></scheduler>", Path.Combine(m_sFolder, "scheduler.config.enc"));
+            FormScheduler window;
+            string error = Program.Start(new[] { "planner", "secret", "_", "SkipAutoloader" }, m_sFolder, out window);
+
+            Assert.Null(error);
+            using (window)
+                Assert.Contains("Inventory/TrackPoint Mass Maintenance", window.Screens);
+        }
+
+        [Fact]
         public void AWrongPasswordStopsTheStart()
         {
             FormScheduler window;
