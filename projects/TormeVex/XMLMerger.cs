@@ -19,6 +19,11 @@ namespace TormeVex
 
         public string MergeXML()
         {
+            // 173 hands a null or empty XML for a client it did not read (no client, no parent client): it adds no setting.
+            if (string.IsNullOrEmpty(m_sOverrideXML))
+                return m_sBaseXML;
+            if (string.IsNullOrEmpty(m_sBaseXML))
+                return m_sOverrideXML;
             XmlDocument result = new XmlDocument();
             result.XmlResolver = null;
             result.LoadXml(m_sBaseXML);
