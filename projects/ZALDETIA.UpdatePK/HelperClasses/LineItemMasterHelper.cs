@@ -53,12 +53,12 @@ namespace ZALDETIA.HelperClasses
             return string.Format(cancel ? "Cancel line {0}?" : "Reactivate line {0}?", line.Number);
         }
 
-        /// <summary>Sets the line items' cancel status; a reactivated line is active again.</summary>
+        /// <summary>Sets the line items' cancel status; a reactivated line is active again. Past the line's last revision date only a user with CanChangeOrderAfterLRD may (as 293's quantity change).</summary>
         public static bool SetLineCancelledStatus(SetLineCanceledParams parameters)
         {
-            if (parameters.LIM.IsLocked && !parameters.AppObject.User.ValidateSecurity("CanChangeOrderAfterLRD"))
+            if (parameters.LIM.EarliestLastRevisionDate != DateTime.MinValue && parameters.LIM.EarliestLastRevisionDate < DateTime.Today && !parameters.AppObject.User.ValidateSecurity("CanChangeOrderAfterLRD"))
             {
-                parameters.FailureMessage = "The line is locked.";
+                parameters.FailureMessage = "This line is past LRD so it cannot be canceled.";
                 return false;
             }
             CanceledStatus status = parameters.CancelledStatus == CanceledStatus.Canceled ? CanceledStatus.Canceled : CanceledStatus.Active;
