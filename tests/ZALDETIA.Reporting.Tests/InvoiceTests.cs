@@ -148,6 +148,27 @@ namespace ZALDETIA.Reporting.Tests
             }
         }
 
+        /// <summary>The server's data access, whose lock check answers as 173's QuoteLocked does for a quote no one holds.</summary>
+        private class AvailableQuoteServer : ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL
+        {
+            public override ZALDETIA.IDataAccess.LockReason QuoteLocked(Guid quoteID) { return ZALDETIA.IDataAccess.LockReason.Available; }
+        }
+
+        [Fact]
+        public void PrintContract_Manufacturer_PrintsAQuoteTheServerFindsAvailable()
+        {
+            Points points = new Points { PrintResult = true };
+            clsApplicationObject appObject = Fixture.AppObject("DisplaySpecialReportButtons=\"True\"");
+            appObject.RemoteDataAccessSQL = new AvailableQuoteServer();
+            using (Invoice invoice = Fixture.Show(appObject, points))
+            {
+                invoice.SaveQuote += q => true;
+                List<string> dialogs = Fixture.ClosingDialogs(() => Viewer(invoice).ClickTool(ZALDETIA.ActiveReports.ActiveReportViewer.RPP_BUTTON_PRINT_SPOC));
+                Assert.Equal(new[] { "spoc Q-1" }, points.Calls);
+                Assert.Empty(dialogs);
+            }
+        }
+
         [Fact]
         public void PrintContract_PrintedButNotSaved_SaysSo()
         {
