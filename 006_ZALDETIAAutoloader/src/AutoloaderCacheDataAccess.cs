@@ -890,7 +890,8 @@ namespace ZALDETIA.Autoloader
             {
                 string machine = Environment.MachineName;
                 var rootDirectory = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
-                bool lockedAtRoot = rootDirectory.StartsWith(oCache.Root.ToString(), StringComparison.OrdinalIgnoreCase);
+                // Only a drive tells a local cache: where every path starts at "/", a shared cache does too.
+                bool lockedAtRoot = Path.VolumeSeparatorChar != Path.DirectorySeparatorChar && rootDirectory.StartsWith(oCache.Root.ToString(), StringComparison.OrdinalIgnoreCase);
 
                 foreach (FileInfo f in oCache.GetFiles("*.?lk", SearchOption.AllDirectories))
                 {

@@ -151,6 +151,22 @@ namespace ZALDETIA.Autoloader.Tests
             Assert.False(Directory.Exists(Path.Combine(m_sRoot, "Temp")));
         }
     
+        [Fact]
+        public void Run_FromTheService_ClearsItsOwnOldCacheLocks_AndLeavesAnotherMachinesLock()
+        {
+            // The data cache is shared: a write lock another machine holds while it fills a folder
+            // stays; one this machine left behind is cleared.
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "same");
+            string folder = Path.Combine(m_sRoot, "cache", "braberen");
+            Directory.CreateDirectory(folder);
+            string other = Path.Combine(folder, Guid.NewGuid() + ".wlk"), own = Path.Combine(folder, Guid.NewGuid() + ".wlk");
+            File.WriteAllText(other, "OTHERHOST");
+            File.WriteAllText(own, Environment.MachineName);
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded }, Run("secret", "same", false, 1));
+            Assert.True(File.Exists(other));
+            Assert.False(File.Exists(own));
+        }
+
         /// <summary>A zip holding one file of the given name and text.</summary>
         private static void WriteZip(string path, string entry, string text)
         {
