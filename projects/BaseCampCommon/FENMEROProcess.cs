@@ -51,10 +51,10 @@ namespace BaseCampCommon
             return oResult;
         }
 
+        /// <summary>Always in double quotes: Mono reads an apostrophe or backslash outside them as a shell would.</summary>
         private static string Quote(string Value)
         {
-            if (string.IsNullOrEmpty(Value)) return "\"\"";
-            return Value.IndexOf(' ') >= 0 ? "\"" + Value + "\"" : Value;
+            return "\"" + Value + "\"";
         }
 
         /// <summary>The Windows path as this machine names it (a new process does not see Mono's path mapping).</summary>

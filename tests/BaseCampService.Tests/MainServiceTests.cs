@@ -90,7 +90,8 @@ namespace BaseCampService.Tests
 
         /// <summary>
         /// Once started, the service cold starts each client of ClientConfig.config.enc whose version
-        /// allows it: its ParadigmPlus.exe run with the client's user, password and "CS".
+        /// allows it: its ParadigmPlus.exe run with the client's user, password and "CS" (a user name
+        /// with an apostrophe, which Mono's command line reads as a quote, as it is).
         /// </summary>
         [Fact]
         public void ServiceStartColdStartsEachClient()
@@ -106,7 +107,7 @@ namespace BaseCampService.Tests
             File.WriteAllText(sProgram, "#!/bin/sh\necho \"$@\" > \"$(dirname \"$0\")/args.txt\"\n");
             System.Diagnostics.Process.Start("chmod", "+x " + sProgram).WaitForExit();
             ClientConfigList oClients = new ClientConfigList();
-            oClients.Add(new ClientConfig { Location = sClient + "\\ParadigmPlus.exe", ClientName = "Demo", UserName = "demo", Password = "secret" });
+            oClients.Add(new ClientConfig { Location = sClient + "\\ParadigmPlus.exe", ClientName = "Demo", UserName = "o'brien", Password = "secret" });
             oClients.WriteConfig(Path.Combine(sAppPath, "ClientConfig.config.enc"));
 
             MainService oService = new MainService(new LogFile(Path.Combine(Path.Combine(sAppPath, "ServiceLogs"), "error.log")), sAppPath);
@@ -116,7 +117,7 @@ namespace BaseCampService.Tests
                 Thread.Sleep(100);
             typeof(ServiceBase).GetMethod("OnStop", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, null);
 
-            Assert.Equal("demo secret CS", File.Exists(sArgs) ? File.ReadAllText(sArgs).Trim() : null);
+            Assert.Equal("o'brien secret CS", File.Exists(sArgs) ? File.ReadAllText(sArgs).Trim() : null);
             Directory.Delete(sAppPath, true);
         }
 
