@@ -311,7 +311,7 @@ Partial Public Class BillOfMaterials_Wrapping
         Return part.Instructions(instruction)
     End Function
 
-    Private Sub MullPartInstructions(ByVal Common As VSACommon, ByVal oMull As Mull, ByVal oMullPart As CommonLibrary.MultilevelBomPart, ByVal oAssembly As CommonLibrary.MultilevelBom, ByVal oSMG As MullHelpers.SubMullGroup, Optional ByVal sQuantity As Single = 0)
+    Private Sub MullPartInstructions(ByVal Common As VSACommon, ByVal oMull As Mull, ByVal oMullPart As CommonLibrary.MultilevelBomPart, ByVal oAssembly As CommonLibrary.MultilevelBom, ByVal oSMG As MullHelpers.SubMullGroup, Optional ByVal sQuantity As Single = 1)
         Dim bProfile, bColor, bCutLength, bMullWidth, bPartLength, bOrientation, bLaminates, bCheckLaminate, bCoatingColor, bNumProduced, bTMULL As Boolean
         Dim nCutLength, nLengthIntervals, nMullLength, nWidth, nHeight As Single
         Dim sExteriorCoatingColor, sExteriorCoatingStaticText, sInteriorFinish, sInteriorColor, sSeries, sATTR2, sATTR1, sMullFrameInterior, sFrameInterior, sMullOrientation, sMullSubProductType, sPartLength As String

@@ -125,4 +125,36 @@ Public Class BillOfMaterialsClassTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AVinylMullsInteriorCoverIsOneCoverCutFromItsShareOfAStockLength()
+        ' Table 214 gives the cover's profile, 213 the allowance on the mull's length.
+        Using database As New LocalDatabase("INSERT INTO AttributesGroup VALUES (214, 0)", "INSERT INTO AttributesGroup VALUES (213, 0)",
+                                            "INSERT INTO Attributes VALUES (214, 'Classic Series', 'MullCoverInterior', 'Standard Mull', 'MC1', '2000-01-01')",
+                                            "INSERT INTO Attributes VALUES (213, 'Classic Series', 'MullCoverInterior', 'Vertical', '0.5', '2000-01-01')")
+            Dim unit As AWindow = UnitOfType(database, "Complete Unit")
+            Dim mull As New Mull With {.MullType = MullTypes.FieldMull, .MullOrientation = MullOrientations.Vertical, .Width = 1.5F, .Height = 48,
+                                       .CurrentAnswer = New Answer With {.DisplayName = "Standard Mull"}}
+            Dim group As New WeltaRia.PKLibrary.MullHelpers.SubMullGroup
+            group.AddMull(mull)
+            Dim cover As New MultilevelBomPart("MullCoverInterior", 1) With {.Description = "Interior Mull Cover Vertical White"}
+            Dim mullBom As New MultilevelBom("Mull 1", 1)
+            ' The 144" stock length of the profile (table 215), as the bill reads its attribute tables.
+            Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1028", "BillOfMaterials_Wrapping", 0)
+            Dim stock As New System.Data.DataTable
+            stock.Columns.Add("AttrValue")
+            stock.Columns.Add("Attr2")
+            stock.Columns.Add("Attr3")
+            stock.Rows.Add("MC1", "144", "White")
+            bill.PropertyBag = New Hashtable From {{"SELECT AttrValue, Attr2 FROM Attributes WHERE GroupID = 215 AND Attr1 = 'MC1'", stock},
+                                                   {"SELECT AttrValue, Attr3 FROM Attributes WHERE GroupID = 215 AND Attr1 = 'MC1'", stock}}
+
+            ' As the vinyl mull bill (VinylMullComponentGeoBom) adds the cover: no quantity given.
+            bill.GetType().GetMethod("MullPartInstructions", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill,
+                New Object() {unit.ParentCommon, mull, cover, mullBom, group, Type.Missing})
+
+            Assert.Equal("1", cover.Instructions.Item("Quantity").Value)
+            Assert.Equal(48.5 / 144, cover.Value, 4)
+        End Using
+    End Sub
+
 End Class
