@@ -345,18 +345,19 @@ namespace WeltaRia
             return question.CurrentAnswer.BackendName;
         }
 
-        /// <summary>Sets Group and Found to the group and question of those IDs (as text); false when the unit has none.</summary>
+        /// <summary>Sets Group and Found to the group and question of those IDs (as text) or back-end names, as the generated
+        /// scripts name them; false when the unit has none.</summary>
         public bool FindQuestion(string GroupID, string QuestionID, ref QuestionGroup Group, ref Question Found)
         {
             if (QuestionGroups == null)
                 return false;
             foreach (QuestionGroup group in QuestionGroups)
             {
-                if (!string.Equals(group.ID.ToString(), GroupID, StringComparison.OrdinalIgnoreCase))
+                if (!string.Equals(group.ID.ToString(), GroupID, StringComparison.OrdinalIgnoreCase) && !string.Equals(group.BackendName, GroupID, StringComparison.OrdinalIgnoreCase))
                     continue;
                 foreach (Question question in group.Questions)
                 {
-                    if (string.Equals(question.QuestionID.ToString(), QuestionID, StringComparison.OrdinalIgnoreCase))
+                    if (string.Equals(question.QuestionID.ToString(), QuestionID, StringComparison.OrdinalIgnoreCase) || string.Equals(question.BackendName, QuestionID, StringComparison.OrdinalIgnoreCase))
                     {
                         Group = group;
                         Found = question;

@@ -84,4 +84,21 @@ Public Class WindowsetInitialSetupTests
         Assert.Equal("QA\Milenix\Images\General\InternalIcon.jpg", narrow.HelpImage)
     End Sub
 
+    <Fact>
+    Public Sub ASubUnitsDefaultingAnswersTheQuestionItFindsOnItsParentUnitByGroupAndQuestionName()
+        Dim hinging As New Question With {.BackendName = "Hinging"}
+        hinging.Answers.Add(New Answer With {.BackendName = "R"})
+        hinging.Answers.Add(New Answer With {.BackendName = "L"})
+        Dim unitGroup As New QuestionGroup With {.BackendName = "Unit"}
+        unitGroup.Questions.Add(hinging)
+        Dim parent As New Window
+        parent.QuestionGroups.Add(unitGroup)
+        ' 180's rule 161: a historic unit on the left is hinged left; the sub-unit has no Unit group of its own.
+        Dim subUnit As New Window With {.ParentWindow = parent, .BaseProductType = ProductTypes.Historic, .WindowLocation = StandardWindowLocations.Left}
+
+        NewSetup().WindowQuestionDefaulting(subUnit)
+
+        Assert.Equal("L", hinging.CurrentAnswer.BackendName)
+    End Sub
+
 End Class
