@@ -368,7 +368,7 @@ namespace WeltaRia
             return false;
         }
 
-        /// <summary>The unit this window belongs to (itself for a unit) and its sub-units, as the generated rules check "any subunit in this unit".</summary>
+        /// <summary>The unit this window belongs to (itself for a unit) and its sub-units at every depth, as the generated rules check "any subunit in this unit".</summary>
         public WindowList GetParentWindowAndAllSubUnits()
         {
             AWindow unit = this;
@@ -376,8 +376,7 @@ namespace WeltaRia
                 unit = unit.ParentWindow;
             WindowList windows = new WindowList();
             windows.Add(unit);
-            foreach (AWindow subUnit in unit.SubUnits)
-                windows.Add(subUnit);
+            windows.AddRange(unit.SubUnits.GetAllSubUnits());
             return windows;
         }
 

@@ -31,7 +31,7 @@ namespace WeltaRia
         }
 
         /// <summary>
-        /// The units of every windowset and, after each unit, its sub-units, as the generated rules
+        /// The units of every windowset and, after each unit, its sub-units at every depth, as the generated rules
         /// check "any unit subunit"; the flags choose whether units and sub-units are listed.
         /// </summary>
         public WindowList GetAllWindowsAndSubunits(bool IncludeUnits, bool IncludeSubUnits)
@@ -42,8 +42,7 @@ namespace WeltaRia
                 if (IncludeUnits)
                     windows.Add(unit);
                 if (IncludeSubUnits)
-                    foreach (AWindow subUnit in unit.SubUnits)
-                        windows.Add(subUnit);
+                    windows.AddRange(unit.SubUnits.GetAllSubUnits());
             }
             return windows;
         }

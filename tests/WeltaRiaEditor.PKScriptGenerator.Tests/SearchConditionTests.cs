@@ -81,6 +81,53 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.True(black.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
         }
 
+        /// <summary>A black unit whose sub-unit (black) holds a white sub-unit of its own.</summary>
+        private static WeltaRia.AWindow UnitWithWhiteSubUnitTwoLevelsDown()
+        {
+            var unit = Call<WeltaRia.AWindow>("Unit", "Black");
+            var subUnit = Call<WeltaRia.AWindow>("Unit", "Black");
+            var inner = Call<WeltaRia.AWindow>("Unit", "White");
+            unit.SubUnits.Add(subUnit);
+            subUnit.ParentWindow = unit;
+            subUnit.SubUnits.Add(inner);
+            inner.ParentWindow = subUnit;
+            return unit;
+        }
+
+        [Fact]
+        public void ARuleOnAnySubunitInThisUnitSeesASubunitOfASubunit()
+        {
+            var rule = Call<RuleDefinition>("HideColonialWhereWhite");
+            rule.ConditionInformation.ConditionTarget = ConditionTargetType.AnySubObject;
+            var filter = Call<WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering>("CompiledFilter", Call<string>("WindowFilterScript", rule));
+
+            var unit = UnitWithWhiteSubUnitTwoLevelsDown();
+            filter.WindowQuestionFiltering(unit);
+
+            Assert.False(unit.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+        }
+
+        [Fact]
+        public void ARuleOnAnyUnitSubunitSeesASubunitOfASubunitOfAnotherUnit()
+        {
+            var rule = Call<RuleDefinition>("HideColonialWhereWhite");
+            rule.ConditionInformation.ConditionTarget = ConditionTargetType.AnySubObjectOfAnyObject;
+            var filter = Call<WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering>("CompiledFilter", Call<string>("WindowFilterScript", rule));
+
+            var group = new WeltaRia.WindowGroup();
+            var windowset = new WeltaRia.Windowset { ParentWindowGroup = group };
+            group.WindowSets.Add(windowset);
+            var unit = Call<WeltaRia.AWindow>("Unit", "Black");
+            foreach (var member in new[] { unit, UnitWithWhiteSubUnitTwoLevelsDown() })
+            {
+                member.ParentWindowset = windowset;
+                windowset.Windows.Add(member);
+            }
+            filter.WindowQuestionFiltering(unit);
+
+            Assert.False(unit.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+        }
+
         [Fact]
         public void AQuestionLikeRuleHoldsWhereTheAnswerMatchesItsPattern()
         {
