@@ -15,7 +15,8 @@ namespace WeltaRia.PKTestHarness
     /// </summary>
     public static class Routings
     {
-        /// <summary>The unit's bill of materials anew, then one sub-assembly for each assembly (the common's, then each window's), with its route's workstations.</summary>
+        /// <summary>The unit's bill of materials anew, then one sub-assembly for each assembly at every level (the common's, then each window's;
+        /// each before the assemblies in it, such as 028's RMA, Reship and marketing item under the unit), with its route's workstations.</summary>
         public static ArrayList CalculateRoutings(this AMullWindowGroup group)
         {
             group.GenerateBOM();
@@ -26,7 +27,7 @@ namespace WeltaRia.PKTestHarness
             return routings;
         }
 
-        private static void AddAssemblies(ArrayList routings, MultilevelBomList assemblies)
+        private static void AddAssemblies(ArrayList routings, ZALDETIAArrayList assemblies)
         {
             foreach (MultilevelBom assembly in assemblies)
             {
@@ -35,6 +36,7 @@ namespace WeltaRia.PKTestHarness
                     if (step is Workstation workstation)
                         subAssembly.WorkCenterSteps.Add(workstation);
                 routings.Add(subAssembly);
+                AddAssemblies(routings, assembly);
             }
         }
 
