@@ -19,7 +19,7 @@ namespace TormeVex
 
     /// <summary>
     /// The multilevel BOM as a tree: each line item's common and window assemblies with their parts
-    /// (part number, description, quantity).
+    /// (part number, description, quantity) and, under each assembly, the assemblies in it.
     /// </summary>
     public class MultilevelBomViewerControl : UserControl
     {
@@ -51,7 +51,7 @@ namespace TormeVex
             m_oTree.ExpandAll();
         }
 
-        private static void AddAssemblies(TreeNode parent, MultilevelBomList assemblies)
+        private static void AddAssemblies(TreeNode parent, ZALDETIAArrayList assemblies)
         {
             if (assemblies == null)
                 return;
@@ -60,6 +60,7 @@ namespace TormeVex
                 TreeNode node = parent.Nodes.Add((assembly.PartNumber ?? assembly.Name) + "  " + assembly.Description + "  x" + assembly.Value);
                 foreach (MultilevelBomPart part in assembly.Parts ?? new MultilevelBomPartList())
                     node.Nodes.Add(part.ID + "  x" + part.Value);
+                AddAssemblies(node, assembly);
             }
         }
     }

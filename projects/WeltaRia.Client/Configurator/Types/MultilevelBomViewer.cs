@@ -6,7 +6,7 @@ namespace WeltaRia
 {
     /// <summary>
     /// The configurator's multilevel BOM viewer (over TormeVex's MultiLevelBomViewerParameters): a tree of each mulled unit's common and window
-    /// assemblies with their parts (part numbers and quantities).
+    /// assemblies with their parts (part numbers and quantities) and, under each assembly, the assemblies in it.
     /// </summary>
     public class MultilevelBomViewer : Form
     {
@@ -32,7 +32,7 @@ namespace WeltaRia
             Controls.Add(tree);
         }
 
-        private static void AddAssemblies(TreeNode parent, MultilevelBomList assemblies)
+        private static void AddAssemblies(TreeNode parent, ZALDETIAArrayList assemblies)
         {
             if (assemblies == null)
             {
@@ -46,6 +46,8 @@ namespace WeltaRia
                 {
                     node.Nodes.Add(part.ID + "  x" + part.Value);
                 }
+
+                AddAssemblies(node, assembly);
             }
         }
     }

@@ -1,0 +1,28 @@
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+using TormeVex;
+using Xunit;
+
+namespace WeltaRia.Client.Tests
+{
+    public class MultilevelBomViewerTests
+    {
+        [Fact]
+        public void TheConfiguratorsBomTreeShowsTheAssembliesInAnAssemblyUnderIt()
+        {
+            // As 172's BOM view hands it a mulled unit's window bills: the unit's assembly with its RMA assembly in it.
+            var unit = new MultilevelBom("Unit");
+            var rma = new MultilevelBom("RMA");
+            rma.Parts.Add(new MultilevelBomPart("R-1", 1));
+            unit.Add(rma);
+            var wrapper = new MultilevelBomWrapper();
+            wrapper.WindowAssemblies.Add(new MultilevelBomList { unit });
+            using (var viewer = new MultilevelBomViewer(new MultiLevelBomViewerParameters { Wrappers = new List<MultilevelBomWrapper> { wrapper } }))
+            {
+                TreeNode shown = ((TreeView)viewer.Controls[0]).Nodes[0].Nodes[1].Nodes[0];
+                Assert.StartsWith("RMA", Assert.Single(shown.Nodes.Cast<TreeNode>()).Text);
+            }
+        }
+    }
+}
