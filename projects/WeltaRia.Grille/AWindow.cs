@@ -345,18 +345,19 @@ namespace WeltaRia
             return question.CurrentAnswer.BackendName;
         }
 
-        /// <summary>Sets Group and Found to the group and question of those IDs (as text); false when the unit has none.</summary>
+        /// <summary>Sets Group and Found to the group and question of those IDs (as text) or back-end names, as the generated
+        /// scripts name them; false when the unit has none.</summary>
         public bool FindQuestion(string GroupID, string QuestionID, ref QuestionGroup Group, ref Question Found)
         {
             if (QuestionGroups == null)
                 return false;
             foreach (QuestionGroup group in QuestionGroups)
             {
-                if (!string.Equals(group.ID.ToString(), GroupID, StringComparison.OrdinalIgnoreCase))
+                if (!string.Equals(group.ID.ToString(), GroupID, StringComparison.OrdinalIgnoreCase) && !string.Equals(group.BackendName, GroupID, StringComparison.OrdinalIgnoreCase))
                     continue;
                 foreach (Question question in group.Questions)
                 {
-                    if (string.Equals(question.QuestionID.ToString(), QuestionID, StringComparison.OrdinalIgnoreCase))
+                    if (string.Equals(question.QuestionID.ToString(), QuestionID, StringComparison.OrdinalIgnoreCase) || string.Equals(question.BackendName, QuestionID, StringComparison.OrdinalIgnoreCase))
                     {
                         Group = group;
                         Found = question;
@@ -367,7 +368,7 @@ namespace WeltaRia
             return false;
         }
 
-        /// <summary>The unit this window belongs to (itself for a unit) and its sub-units, as the generated rules check "any subunit in this unit".</summary>
+        /// <summary>The unit this window belongs to (itself for a unit) and its sub-units at every depth, as the generated rules check "any subunit in this unit".</summary>
         public WindowList GetParentWindowAndAllSubUnits()
         {
             AWindow unit = this;
@@ -375,8 +376,7 @@ namespace WeltaRia
                 unit = unit.ParentWindow;
             WindowList windows = new WindowList();
             windows.Add(unit);
-            foreach (AWindow subUnit in unit.SubUnits)
-                windows.Add(subUnit);
+            windows.AddRange(unit.SubUnits.GetAllSubUnits());
             return windows;
         }
 
