@@ -296,6 +296,23 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void ThePartsTabShowsThePartOfAnActiveItemMasterWhoseCodeHoldsAStar()
+        {
+            DataSet ds = PartsData();
+            foreach (DataRow master in ds.Tables["ItemMasters"].Rows)
+                master["IsDeleted"] = true;
+            ds.Tables["ItemMasters"].Rows.Add(3, "2*4 STUD", "Stud", 0, 0, false);
+            ds.Tables["ParadigmPlusParts_Parts"].Rows.Add("2*4 STUD", "Stud", "EA", "FT");
+            using (Form form = new Form())
+            using (ParadigmPlusPartsControl parts = new ParadigmPlusPartsControl())
+            {
+                DataGridView grid = Tab(form, parts, () => parts.Initialize(ds, new BindingSource(), null, false), "dgvParadigmPlusParts");
+
+                Assert.Equal(1, grid.Rows.Cast<DataGridViewRow>().Count(row => !row.IsNewRow));
+            }
+        }
+
+        [Fact]
         public void AChangedVendorPartNeedsALocationAVendorAndAVendorPartNumber()
         {
             DataSet ds = PartsData();
