@@ -1,13 +1,14 @@
 using System;
 using System.Drawing;
 using System.Linq;
+using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>The filter dialog of the shipping schedule, which no part holds: the values each of the view's fields must hold
-    /// (comma separated); OK writes them into the fields' filters.</summary>
+    /// (comma separated, a comma within a quoted value kept in it); OK writes them into the fields' filters.</summary>
     public class FormSetupViewFilter : Form
     {
         private readonly DataGridView grdFilters = new DataGridView { Name = "grdFilters", Location = new Point(12, 12), Size = new Size(360, 220),
@@ -39,7 +40,7 @@ namespace ZALDETIA.SchedulerNET
         {
             grdFilters.EndEdit();
             for (int i = 0; i < oView.Fields.Count; i++)
-                oView.Fields[i].Filters = Convert.ToString(grdFilters.Rows[i].Cells[1].Value).Split(',')
+                oView.Fields[i].Filters = Regex.Split(Convert.ToString(grdFilters.Rows[i].Cells[1].Value), ",(?=(?:[^']*'[^']*')*[^']*$)")
                     .Select(s => s.Trim()).Where(s => s.Length > 0).ToList();
         }
     }

@@ -5,6 +5,14 @@ using System.Reflection;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {
+    public partial class ScreenData
+    {
+        public override void SaveSearchFilter(string Serialization, int ViewID, bool Delete, CurrentTab Tab)
+        {
+            Writes.Add("search filter of view " + ViewID);
+        }
+    }
+
     /// <summary>The shipping schedule (287's FormShippingSchedule).</summary>
     public partial class ScreenTests
     {
@@ -26,6 +34,25 @@ namespace ZALDETIA.SchedulerNET.Tests
 
             Assert.Equal(new[] { "5001", "5002" }, Find<ShippingScheduleControl>(schedule, "shippingScheduleControl1").View.ViewItems.Select(i => ((ZALDETIA.View.WorkOrderViewTag)i.Tag).WorkOrderNumber));
             Assert.Equal("Current View: Default", Find<StatusBar>(schedule, "statusBar1").Panels[0].Text);
+            schedule.Dispose();
+        }
+
+        [Fact]
+        public void TheShippingSchedulesFilterDialogKeepsAClauseWhoseQuotedValueHoldsAComma()
+        {
+            m_oData.Procedures["GetOrdersWithStatusFiltered"] = ScreenData.Table("WorkOrderNumber");
+            m_oData.Procedures["LoadSearchFilter"] = ScreenData.Table("Serialization");
+            Form schedule = (Form)m_oWindow.OpenScreen("Shipping/Shipping Schedule");
+            schedule.Hide();
+            ShippingScheduleControl control = Find<ShippingScheduleControl>(schedule, "shippingScheduleControl1");
+
+            MessageBoxCloser.Answer(() => control.ApplyFilterFillData(false), dialog =>
+            {
+                ((DataGridView)dialog.Controls.Find("grdFilters", true).Single()).Rows[0].Cells[1].Value = "= 'Smith, John', OR, = 'Jones'";
+                return DialogResult.OK;
+            });
+
+            Assert.Equal(new[] { "= 'Smith, John'", "OR", "= 'Jones'" }, control.View.Fields[0].Filters);
             schedule.Dispose();
         }
     }
