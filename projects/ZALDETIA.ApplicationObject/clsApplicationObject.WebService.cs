@@ -20,9 +20,13 @@ namespace ZALDETIA.ApplicationObject
         {
         }
 
+        /// <summary>Made without the local store: the server's data access, made afterwards, is its data access.</summary>
+        private bool m_bServerOnly;
+
         /// <summary>An application object on the configuration, user and folder given; the data access is made afterwards.</summary>
         public clsApplicationObject(ApplicationObjectCreationParams CreationParams)
         {
+            m_bServerOnly = CreationParams.SkipLocalDataAccessInitialization;
             AppConfig = CreationParams.AppConfig;
             User = CreationParams.User;
             if (!string.IsNullOrEmpty(CreationParams.AppPath))

@@ -25,7 +25,8 @@ namespace ZALDETIA.ApplicationObject
 
         /// <summary>
         /// Makes RemoteDataAccessSQL: the server database's data access on the configuration's
-        /// SQLServerConnectionString, working for the logged-in user, if any. The programs pass
+        /// SQLServerConnectionString, working for the logged-in user, if any, and the data access
+        /// of an object made without the local store (a web service's). The programs pass
         /// true and the scheduler null; the parts do not say what the flag chose (its logging
         /// wrapper is left out), so each value makes the same data access.
         /// </summary>
@@ -36,6 +37,8 @@ namespace ZALDETIA.ApplicationObject
             if (User != null)
                 access.UserID = User.UserID;
             RemoteDataAccessSQL = access;
+            if (m_bServerOnly)
+                DataAccess = access;
         }
 
         /// <summary>
