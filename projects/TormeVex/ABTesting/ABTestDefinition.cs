@@ -9,7 +9,7 @@ namespace TormeVex.ABTesting
     [Serializable]
     public class ABTestDefinition : AWTSBinarySerialization
     {
-        /// <summary>The definitions of the reader's rows, each filled from the columns named as its properties.</summary>
+        /// <summary>The definitions of the reader's rows, each filled from the columns named as its properties, its code from TestCode.</summary>
         public static ABTestDefinitionCollection FillABTestDefinitions(System.Data.IDataReader reader)
         {
             ABTestDefinitionCollection definitions = new ABTestDefinitionCollection();
@@ -17,6 +17,7 @@ namespace TormeVex.ABTesting
             {
                 ABTestDefinition definition = new ABTestDefinition();
                 ModelData.Fill(definition, reader);
+                definition.Code = reader["TestCode"] as string;
                 definitions.Add(definition);
             }
             return definitions;
