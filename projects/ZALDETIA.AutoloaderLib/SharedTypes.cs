@@ -81,12 +81,12 @@ namespace ZALDETIA.AutoloaderLib
         }
     }
 
-    /// <summary>Names and images the Autoloader's windows show (config: branding).</summary>
+    /// <summary>Names and images the Autoloader's windows show (config: branding); a config that names none keeps 007's defaults.</summary>
     public class BrandingConfiguration
     {
-        public string ApplicationName { get; set; }
-        public string ApplicationLogo { get; set; }
-        public string ApplicationIcon { get; set; }
+        public string ApplicationName { get; set; } = "Paradigm+";
+        public string ApplicationLogo { get; set; } = "application.jpg";
+        public string ApplicationIcon { get; set; } = "application.ico";
         public bool HideFenmeroLogo { get; set; }
     }
 
