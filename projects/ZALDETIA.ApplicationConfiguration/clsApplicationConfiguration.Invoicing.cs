@@ -8,8 +8,8 @@ namespace ZALDETIA.ApplicationConfiguration
         /// <summary>What the system calls cash deposits, and a tax exemption.</summary>
         public string CashDepositsDisplayNamePlural { get; private set; } = string.Empty;
         public string TaxExemptDisplayName { get; private set; } = string.Empty;
-        /// <summary>What the system calls one favorite (the configuration session's messages name it).</summary>
-        public string MyFavoritesNameSingular { get; private set; } = string.Empty;
+        /// <summary>What the system calls one favorite (the configuration session's messages name it); 049's Strings name it when no file does.</summary>
+        public string MyFavoritesNameSingular { get; private set; } = Strings.MyFavoritesNameSingular;
 
         private void ProcessInvoicingSetting(string Name, string sValue, bool bValue)
         {

@@ -78,5 +78,29 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Equal(ProductTreeImageType.WindowSet, image.ProductTreeImageKind);
             Assert.Equal(5, ((WindowSetImages)image.ProductTreeImage).WindowSetID);
         }
+
+        /// <summary>The server database, holding the user's favorite of brand 3, saved with no line.</summary>
+        private class FavoriteWithoutLine : ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL
+        {
+            public override Favorite GetUserFavorite(int favoriteID, bool loadUnitConfiguration)
+            {
+                return new Favorite { FavoriteID = favoriteID, BrandID = 3 };
+            }
+        }
+
+        /// <summary>A configuration that names no favorite calls it a My Favorite, the ApplicationConfiguration assembly's own name for it, when a new line can't start from it.</summary>
+        [Fact]
+        public void AFavoriteANewLineCannotStartFromIsNamedAMyFavoriteWhenTheConfigurationNamesNone()
+        {
+            var dataAccess = (IAppDataAccess)new BrandThree().GetTransparentProxy();
+            var group = new WindowGroup { DataAccess = dataAccess, ParadigmPlusAppConfig = dataAccess.ParadigmPlusAppConfig };
+            var app = new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration(), DataAccess = new FavoriteWithoutLine() };
+            var configInfo = new ConfigurationSessionParameters(null, null, null, new clsQuotation(), false, false, dataAccess, new MultiBrandDataAccess(dataAccess), "Main",
+                ManufacturerMeasurementTypes.English, 0.125f, false, false, null, false, 1, false, false, false, false, app, null, null, null,
+                null, group, null, false, null, false, null, null, null, false, null, null, false);
+            var session = new ConfigurationSession(configInfo, ConfigurationSessionContexts.NewLine);
+
+            Assert.Equal("This My Favorite is not valid for the current quote.", session.TryInitiateSessionFromMyFavorite(7));
+        }
     }
 }
