@@ -265,6 +265,7 @@ namespace WeltaRiaEditor
                 if (AppObject.AppIcon != null)
                     Icon = AppObject.AppIcon;
                 AddCustomMenuOptions();
+                HookChangeControlComment();
                 BrandList brands = new BrandList();
                 Brand defaultBrand = BrandsHelper.GetDefaultBrand(m_oConfig.ParadigmPlusDBName);
                 defaultBrand.SqlConnectionString = m_oConfig.ParadigmPlusConnectionString;
@@ -299,12 +300,23 @@ namespace WeltaRiaEditor
                 mnuTools.DropDownItems.Add(option.Name, null, new EventHandler(option.ClickEvent));
         }
 
+        /// <summary>
+        /// 277's change control asks for the comment of its logged changes (after each at log level 3,
+        /// and of those not yet commented before another brand is chosen) on the Tools menu's comment
+        /// screen; a brand's change control is made anew, so each is handed it.
+        /// </summary>
+        private void HookChangeControlComment()
+        {
+            AppObject.ChangeControl.EditChangeComment = () => mnuChangeControlComments_Click(this, EventArgs.Empty);
+        }
+
         /// <summary>The chosen brand becomes the editor's, and its window sets and windows are listed.</summary>
         private void cboBrandFilter_SelectedIndexChanged(object sender, EventArgs e)
         {
             try
             {
                 AppObject.SetBrandInformation((Brand)cboBrandFilter.SelectedItem);
+                HookChangeControlComment();
                 LoadWindowSets();
             }
             catch (Exception ex)

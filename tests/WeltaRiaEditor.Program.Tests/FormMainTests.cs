@@ -271,6 +271,47 @@ namespace WeltaRiaEditor.Program.Tests
         }
 
         [Fact]
+        public void AtChangeControlLogLevelThreeANewPricingTableAsksForTheChangesProjectAndComment()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            EditorAppObject editor = EditorMemory.Editor(dataAccess);
+            typeof(EditorAppObject).GetProperty("ChangeControl").SetValue(editor, new WeltaRiaEditor.TemplatesLogicCore.PKChangeControl(3, Guid.NewGuid(), "demo", editor.DataAccess));
+            FormMain form = OpenInMemory(editor);
+            var opened = new List<string>();
+            MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == "menuItemPricingAttributes").PerformClick(), f =>
+            {
+                opened.Add(f.GetType().Name);
+                if (f is PricingByGroup)
+                {
+                    f.BeginInvoke((Action)(() =>
+                    {
+                        ((ToolStrip)f.Controls.Find("toolStripMain", true)[0]).Items["toolStripButtonAdd"].PerformClick();
+                        f.DialogResult = DialogResult.Cancel;
+                    }));
+                    return DialogResult.None;
+                }
+                // Its OK asks for the comment on a dialog of its own, which the next tick answers.
+                if (f is PricingCodes)
+                {
+                    f.BeginInvoke((Action)(() =>
+                    {
+                        f.Controls.Find("textBoxName", true)[0].Text = "Colors";
+                        ((Button)f.Controls.Find("butOK", true)[0]).PerformClick();
+                    }));
+                    return DialogResult.None;
+                }
+                f.Controls.Find("txtProjectID", true)[0].Text = "P8";
+                f.Controls.Find("txtComments", true)[0].Text = "Color table";
+                ((Button)f.Controls.Find("btnSave", true)[0]).PerformClick();
+                return DialogResult.OK;
+            });
+            Assert.Equal(new[] { "PricingByGroup", "PricingCodes", "FormChangeControlComments" }, opened);
+            Assert.Equal(new object[] { "P8", "Color table" }, dataAccess.Calls.Last(c => c.MethodName == "SaveChangeControlComment").Args.Skip(3).ToArray());
+            EditorField.SetValue(form, null);
+            form.Close();
+        }
+
+        [Fact]
         public void DeleteWindowAsksThenDeletesTheSelectedWindowThroughTheDataAccess()
         {
             var dataAccess = new EditorMemory.MemoryDataAccess();
