@@ -151,7 +151,10 @@ namespace ZALDETIA.SchedulerNET
             return Query("GetUomInformationForItems", "@ItemMasterIDs", string.Join(",", ItemMasterIDs));
         }
 
-        /// <summary>Saves the added, changed and deleted units of measure of the table.</summary>
+        /// <summary>
+        /// Saves the added, changed and deleted units of measure of the table, a changed one with its
+        /// columns as parameters (229's units form: the name, factor, unit flags and Status, its delete).
+        /// </summary>
         public virtual void SaveUnitsOfMeasure(DataTable Units)
         {
             DataTable changes = Units.GetChanges();
@@ -162,7 +165,7 @@ namespace ZALDETIA.SchedulerNET
                     if (row.RowState == DataRowState.Deleted)
                         Execute("DeleteUnitOfMeasure", "@UnitID", row["UnitID", DataRowVersion.Original]);
                     else
-                        Execute("SaveUnitOfMeasure", "@UnitID", row["UnitID"], "@ItemMasterID", row["ItemMasterID"], "@Name", row["Name"], "@ConversionFactor", row["ConversionFactor"]);
+                        Execute("SaveUnitOfMeasure", changes.Columns.Cast<DataColumn>().SelectMany(c => new[] { "@" + c.ColumnName, row[c] }).ToArray());
                 }
             }
             Units.AcceptChanges();

@@ -231,6 +231,32 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void AChangedUnitOfMeasureIsSavedFromTheFormsTable()
+        {
+            // The item's units as the units form's own query reads them.
+            DataTable units = new DataTable("UnitsOfMeasure");
+            units.Columns.Add("UnitID", typeof(int));
+            units.Columns.Add("ItemMasterID", typeof(int));
+            units.Columns.Add("UnitName", typeof(string));
+            units.Columns.Add("ConversionFactor", typeof(double));
+            foreach (string flag in new[] { "IsStockUoM", "DefaultPurchaseUoM", "IsResellUoM", "Status", "IsCutLengthUoM" })
+                units.Columns.Add(flag, typeof(bool));
+            units.Rows.Add(1, 3, "Each", 1.0, true, true, false, true, false);
+            units.AcceptChanges();
+            using (FormUnitsOfMeasure form = new FormUnitsOfMeasure())
+            {
+                System.Reflection.BindingFlags field = System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance;
+                typeof(FormUnitsOfMeasure).GetField("m_oDataTable", field).SetValue(form, units);
+                // Its own read needs the server: the error is shown and the units it holds are listed.
+                MessageBoxCloser.Answer(() => form.Initialize(RecordingDataAccess.Configured(""), 3, false, false, null), f => DialogResult.OK);
+                form.Show();
+                units.Rows[0]["UnitName"] = "Piece";
+                // The changed unit is sent by the form's own columns (it read a Name the table has not).
+                Assert.Throws<InvalidOperationException>(() => ((Button)form.Controls.Find("btnSave", true)[0]).PerformClick());
+            }
+        }
+
+        [Fact]
         public void AJournalOfTheLastMonthAsksTheServerWithoutDates()
         {
             JournalQuery data = new JournalQuery();
