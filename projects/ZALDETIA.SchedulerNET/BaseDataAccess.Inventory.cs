@@ -229,25 +229,32 @@ namespace ZALDETIA.SchedulerNET
         #endregion
 
         #region Purchase lots, vendors and purchase orders
+        /// <summary>The lots in a table named PurchaseLots, where 284's lot list and 229's lots form read them.</summary>
         public virtual DataSet GetPurchaseLots(string PurchaseOrderID)
         {
-            return QuerySet("GetPurchaseLots", "@PurchaseOrderID", PurchaseOrderID);
+            return PurchaseLots(QuerySet("GetPurchaseLots", "@PurchaseOrderID", PurchaseOrderID));
         }
 
         public virtual DataSet GetPurchaseLotsByItem(int ItemMasterID)
         {
-            return QuerySet("GetPurchaseLotsByItem", "@ItemMasterID", ItemMasterID);
+            return PurchaseLots(QuerySet("GetPurchaseLotsByItem", "@ItemMasterID", ItemMasterID));
         }
 
-        /// <summary>Saves the added and changed purchase lots of the data set's first table.</summary>
+        private static DataSet PurchaseLots(DataSet Lots)
+        {
+            if (Lots.Tables.Count > 0)
+                Lots.Tables[0].TableName = "PurchaseLots";
+            return Lots;
+        }
+
+        /// <summary>Saves the added and changed purchase lots of the data set's first table, each with its columns as parameters (284's lot list: ID, item, order, received quantity and cost, ...).</summary>
         public virtual void SavePurchaseLots(DataSet PurchaseLots)
         {
             DataTable changes = PurchaseLots.Tables.Count > 0 ? PurchaseLots.Tables[0].GetChanges(DataRowState.Added | DataRowState.Modified) : null;
             if (changes != null)
             {
                 foreach (DataRow row in changes.Rows)
-                    Execute("SavePurchaseLot", "@LotID", row["LotID"], "@ItemID", row["ItemID"], "@PurchaseOrderID", row["PurchaseOrderID"],
-                        "@BranchID", row["BranchID"], "@QuantityOrdered", row["QuantityOrdered"], "@QuantityReceived", row["QuantityReceived"]);
+                    Execute("SavePurchaseLot", changes.Columns.Cast<DataColumn>().SelectMany(c => new[] { "@" + c.ColumnName, row[c] }).ToArray());
             }
             PurchaseLots.AcceptChanges();
         }

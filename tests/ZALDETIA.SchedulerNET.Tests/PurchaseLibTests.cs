@@ -106,7 +106,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
-        public void AReceivedChangeIsFoldedIntoTheLotsRowAndANewLotGetsARow()
+        public void AReceivedChangeIsFoldedIntoTheLotsRowAndANewLotGetsARowBothSavedByTheTablesColumns()
         {
             DataSet data = new DataSet();
             DataTable table = data.Tables.Add("PurchaseLots");
@@ -129,6 +129,13 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal(2, table.Rows.Count);
             Assert.Equal("I2", table.Rows[1]["ItemID"]);
             Assert.Equal(DBNull.Value, table.Rows[1]["ID"]);
+            // The purchase order's save sends them by the table's own columns (it read a LotID the table has not).
+            Assert.Throws<InvalidOperationException>(() => new NoServer().SavePurchaseLots(data));
+        }
+
+        private class NoServer : BaseDataAccess
+        {
+            public override System.Data.SqlClient.SqlConnection GetFENMEROConn() { throw new InvalidOperationException("no server"); }
         }
     }
 }
