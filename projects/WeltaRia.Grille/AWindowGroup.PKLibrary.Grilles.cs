@@ -31,7 +31,7 @@ namespace WeltaRia
                     RadiusSegment arc = segment as RadiusSegment;
                     if (arc == null)
                     {
-                        Point start = segment.GetStartPoint(), end = segment.GetEndPoint();
+                        PointF start = segment.GetStartPoint(), end = segment.GetEndPoint();
                         float dx = end.X - start.X, dy = end.Y - start.Y;
                         foreach (var piece in GrilleBarCutting.KeptPieces(outlines, bar, start, end))
                             layer.AddPrime(new DrawLine((float)(start.X + dx * piece.Key), (float)(start.Y + dy * piece.Key), (float)(start.X + dx * piece.Value), (float)(start.Y + dy * piece.Value)));

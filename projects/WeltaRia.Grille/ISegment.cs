@@ -4,8 +4,8 @@ namespace WeltaRia
     public partial interface ISegment
     {
         SegmentTypes SegmentType { get; }
-        Point GetStartPoint();
-        Point GetEndPoint();
+        System.Drawing.PointF GetStartPoint();
+        System.Drawing.PointF GetEndPoint();
         float Length { get; }
         ISegment CloneMe();
     }

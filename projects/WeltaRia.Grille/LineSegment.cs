@@ -42,14 +42,14 @@ namespace WeltaRia
             get { return SegmentTypes.Line; }
         }
 
-        public Point GetStartPoint()
+        public System.Drawing.PointF GetStartPoint()
         {
-            return new Point(StartX, StartY);
+            return new System.Drawing.PointF(StartX, StartY);
         }
 
-        public Point GetEndPoint()
+        public System.Drawing.PointF GetEndPoint()
         {
-            return new Point(EndX, EndY);
+            return new System.Drawing.PointF(EndX, EndY);
         }
 
         public float Length

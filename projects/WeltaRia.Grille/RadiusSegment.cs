@@ -28,19 +28,19 @@ namespace WeltaRia
         // The arc runs from StartAngle (radians) through the sweep EndAngle around its center; a negative sweep runs clockwise.
         public SegmentTypes SegmentType { get; set; } = SegmentTypes.Radius;
 
-        public Point GetStartPoint()
+        public System.Drawing.PointF GetStartPoint()
         {
             return PointAt(StartAngle);
         }
 
-        public Point GetEndPoint()
+        public System.Drawing.PointF GetEndPoint()
         {
             return PointAt(StartAngle + EndAngle);
         }
 
-        private Point PointAt(double radians)
+        private System.Drawing.PointF PointAt(double radians)
         {
-            return new Point((float)(CenterX + Radius * Math.Cos(radians)), (float)(CenterY + Radius * Math.Sin(radians)));
+            return new System.Drawing.PointF((float)(CenterX + Radius * Math.Cos(radians)), (float)(CenterY + Radius * Math.Sin(radians)));
         }
 
         public float Length

@@ -60,4 +60,20 @@ Public Class GP25Tests
         Next
     End Sub
 
+    <Fact>
+    Public Sub AScallopFromTheCornerAlongTheSillClosesItsOutline()
+        ' A scallop of radius 12 from the corner 16 along the sill: its ends touch the side and the sill, so two of
+        ' its pieces share the sill's index and the sort reads their end points (the written Point it got there was
+        ' no PointF to the late-bound sort, which threw).
+        Dim pattern As Object = RectanglePatternTests.LoadPattern("25", 36, 60)
+        Dim bar As GrilleBar = pattern.GetScallopGrilleBar(0.0F, 0.0F, 16.0F, 0.0F, 12.0F, 0.75F, pattern.glass(0), Nothing, Nothing, Nothing)
+
+        Dim pieces = bar.GrilleBarSegments.Cast(Of ISegment)().ToList()
+        Assert.Equal({11.625F, 12.375F}, pieces.OfType(Of RadiusSegment)().Select(Function(arc) arc.Radius))
+        For i = 0 To pieces.Count - 1
+            Dim [end] = pieces(i).GetEndPoint(), following = pieces((i + 1) Mod pieces.Count).GetStartPoint()
+            Assert.True(Math.Abs([end].X - following.X) < 0.001 AndAlso Math.Abs([end].Y - following.Y) < 0.001, $"piece {i} ends at {[end]}, the next starts at {following}")
+        Next
+    End Sub
+
 End Class
