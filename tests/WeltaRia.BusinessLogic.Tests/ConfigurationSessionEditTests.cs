@@ -86,6 +86,19 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Single(session.WindowGroup.mullWindowGroups);
         }
 
+        /// <summary>An edited line counts as booked by its item's order date, not its product group's start order date (which took every mulling action from a dated product's line).</summary>
+        [Fact]
+        public void AnEditedLineIsBookedByItsOrderDateNotItsProductGroupsDate()
+        {
+            var parameters = EditParameters();
+            parameters.EditedLIM.LineItems.Add(new clsLineItem { StartOrderDate = DateTime.Today });
+            Assert.False(new ConfigurationSession(parameters, ConfigurationSessionContexts.EditLine).WasBooked);
+
+            parameters = EditParameters();
+            parameters.EditedLIM.LineItems.Add(new clsLineItem { OrderDate = DateTime.Today });
+            Assert.True(new ConfigurationSession(parameters, ConfigurationSessionContexts.EditLine).WasBooked);
+        }
+
         /// <summary>A chosen grille app answer lets the grille patterns be truncated anew (the session passed the window set refresh flag instead).</summary>
         [Fact]
         public void AChosenGrilleAppAnswerResetsTheGrilleTruncations()

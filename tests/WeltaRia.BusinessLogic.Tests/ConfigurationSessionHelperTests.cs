@@ -37,7 +37,7 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Equal(50 + clsQuotation.LineNumberSeed, lim.Number);
 
             var edited = new clsLineItemMaster(20);
-            edited.LineItems.Add(new clsLineItem { specialOrderStatus = SpecialOrderStatus.Approved, StartOrderDate = DateTime.Today });
+            edited.LineItems.Add(new clsLineItem { specialOrderStatus = SpecialOrderStatus.Approved, OrderDate = DateTime.Today });
             lim = ConfigurationSessionHelper.InitializeNextLIM(null, ConfigurationSessionContexts.EditLine, Parameters(quote, edited), null,
                 out wasBooked, out status, "Quote", out topInfo);
             Assert.Same(edited, lim);

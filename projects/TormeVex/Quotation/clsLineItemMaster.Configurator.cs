@@ -12,10 +12,10 @@ namespace TormeVex.Quotation
             get { return GetAllLineItems().Select(item => item.Number).DefaultIfEmpty(0).Max(); }
         }
 
-        /// <summary>Whether the line was booked: its first line item has an order date (the session's rule).</summary>
+        /// <summary>Whether the line was booked: its first line item has an order date (the session's rule; StartOrderDate is its product group's).</summary>
         public bool LineItemWasBooked()
         {
-            return GetStartOrderDate() != System.DateTime.MinValue;
+            return FirstLineOrNull != null && FirstLineOrNull.OrderDate != System.DateTime.MinValue;
         }
 
         /// <summary>The special order status of the master's first line item that has one.</summary>
