@@ -86,17 +86,26 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Single(session.WindowGroup.mullWindowGroups);
         }
 
-        /// <summary>An edited line counts as booked by its item's order date, not its product group's start order date (which took every mulling action from a dated product's line).</summary>
+        /// <summary>An edited line counts as booked by its item's order date, not its product group's start order date (which took every mulling action from a dated product's line); the line's serialization carries the date and its special order status, and a plain line has none.</summary>
         [Fact]
-        public void AnEditedLineIsBookedByItsOrderDateNotItsProductGroupsDate()
+        public void AnEditedLineIsBookedByItsOrderDateAndHasOnlyItsOwnSpecialOrderStatus()
         {
             var parameters = EditParameters();
             parameters.EditedLIM.LineItems.Add(new clsLineItem { StartOrderDate = DateTime.Today });
-            Assert.False(new ConfigurationSession(parameters, ConfigurationSessionContexts.EditLine).WasBooked);
+            var plain = new ConfigurationSession(parameters, ConfigurationSessionContexts.EditLine);
+            Assert.False(plain.WasBooked);
+            // A line item that is no special order has none (it had Test, and the top text named it a special order).
+            Assert.Equal(SpecialOrderStatus.None, plain.SpecialOrderStatus);
 
+            // An ordered special order line, handed to the configurator in its serialization as 016 hands it.
             parameters = EditParameters();
-            parameters.EditedLIM.LineItems.Add(new clsLineItem { OrderDate = DateTime.Today });
-            Assert.True(new ConfigurationSession(parameters, ConfigurationSessionContexts.EditLine).WasBooked);
+            parameters.EditedLIM.LineItems.Add(new clsLineItem { OrderDate = DateTime.Today, specialOrderStatus = SpecialOrderStatus.Approved });
+            var handed = new clsLineItemMaster();
+            handed.LoadSerialization(parameters.EditedLIM.GetSerialization());
+            parameters.EditedLIM = handed;
+            var session = new ConfigurationSession(parameters, ConfigurationSessionContexts.EditLine);
+            Assert.True(session.WasBooked);
+            Assert.Equal(SpecialOrderStatus.Approved, session.SpecialOrderStatus);
         }
 
         /// <summary>A chosen grille app answer lets the grille patterns be truncated anew (the session passed the window set refresh flag instead).</summary>

@@ -27,12 +27,13 @@ namespace ZALDETIA.LocalDataAccess.Tests
         }
 
         [Fact]
-        public void ASavedLineKeepsItsStopTypeChargesNotesAndFlags()
+        public void ASavedLineKeepsItsStopTypeChargesNotesFlagsAndStates()
         {
             clsDataAccess access = db.Open();
             clsQuotation quote = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.Open };
             clsLineItemMaster line = new clsLineItemMaster(1) { StopType = TormeVex.StopTypeEnum.Stop };
-            line.LineItems.Add(new clsLineItem { Room = "Kitchen", PKNotes = "Tempered", PackingCharge = 12.5, ManufacturerFreight = 40, IsDoor = true, Installable = Installable.ModifiedInstall });
+            line.LineItems.Add(new clsLineItem { Room = "Kitchen", PKNotes = "Tempered", PackingCharge = 12.5, ManufacturerFreight = 40, IsDoor = true, Installable = Installable.ModifiedInstall,
+                OrderDate = new DateTime(2026, 3, 2), specialOrderStatus = SpecialOrderStatus.Approved, SpecialOrderApproval = true });
             quote.AddLineItemMaster(line);
             Assert.True(access.AddSmartQuote(quote, db.UserID, false, null));
 
@@ -41,6 +42,8 @@ namespace ZALDETIA.LocalDataAccess.Tests
             Assert.Equal(TormeVex.StopTypeEnum.Stop, loaded.LineItemMasters[0].StopType);
             clsLineItem item = loaded.LineItemMasters[0].LineItems[0];
             Assert.Equal(new object[] { "Kitchen", "Tempered", 12.5, 40.0, true, Installable.ModifiedInstall }, new object[] { item.Room, item.PKNotes, item.PackingCharge, item.ManufacturerFreight, item.IsDoor, item.Installable });
+            // Its order date and special order state (the line came back unbooked, unapproved and with no special order status).
+            Assert.Equal(new object[] { new DateTime(2026, 3, 2), SpecialOrderStatus.Approved, true }, new object[] { item.OrderDate, item.specialOrderStatus, item.SpecialOrderApproval });
         }
     }
 }

@@ -164,7 +164,8 @@ namespace TormeVex.Quotation
         public DateTime SpecialOrderEmailSent { get; set; }
         public DateTime SpecialOrderExpireDate { get; set; }
         public bool SpecialOrderOpened { get; set; }
-        public SpecialOrderStatus specialOrderStatus { get; set; }
+        /// <summary>None for a line item that is no special order (the default Test made every line one).</summary>
+        public SpecialOrderStatus specialOrderStatus { get; set; } = SpecialOrderStatus.None;
         public bool SpecialUnitDrawingSet { get; set; }
         public bool SpecialUnitPricingSet { get; set; }
         public bool OnceSpecialOrderApproved { get; set; }

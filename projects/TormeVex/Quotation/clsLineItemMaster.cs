@@ -220,9 +220,10 @@ namespace TormeVex.Quotation
             "DealerExtendedPrice", "CustomerExtendedPrice", "OriginalDealerPrice", "OriginalCustomerPrice", "OriginalListPrice",
             "OverrideDealerPrice", "OverrideCustomerPrice", "OverrideDealerDiscount" };
 
-        /// <summary>What the configurator works out for a line item beside its prices (its room, limitations, notes, charges, freight and flags), which the server's save reads.</summary>
+        /// <summary>What the configurator works out for a line item beside its prices (its room, limitations, notes, charges, freight and flags), which the server's save reads, and its order date and special order state, which the session and 293 read.</summary>
         private static readonly string[] LineItemValues = { "Room", "Limitations", "PKNotes", "OriginalOrderNumber", "PackingCharge", "InstallationCharge", "ServiceCharge",
-            "ManufacturerFreight", "CustomerDiscountableAmount", "SpecialOrderStatusID", "OSMCount", "Installable", "IsScreen", "IsDoor", "IsRemake", "HasPKCustomSetupCharge", "CanHaveServiceCharge" };
+            "ManufacturerFreight", "CustomerDiscountableAmount", "SpecialOrderStatusID", "OSMCount", "Installable", "IsScreen", "IsDoor", "IsRemake", "HasPKCustomSetupCharge", "CanHaveServiceCharge",
+            "OrderDate", "specialOrderStatus", "SpecialOrderApproval" };
 
         /// <summary>The line item's price modifiers (with their override types), customer price modifiers, discounts and cost modifiers.</summary>
         private static readonly string[] LineItemMods = { "PricingModifiers", "PricingModifiersCustomer", "Discounts", "CostMods" };
