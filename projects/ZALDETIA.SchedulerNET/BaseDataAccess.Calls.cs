@@ -255,23 +255,23 @@ namespace ZALDETIA.SchedulerNET
             return Query("GetReceivingThresholds", "@IncludeInactive", IncludeInactive);
         }
 
+        /// <summary>The links of thresholds to users and to groups, in tables named Users and Groups.</summary>
         public virtual DataSet GetReceivingThresholdAssociations()
         {
-            return QuerySet("GetReceivingThresholdAssociations");
+            DataSet result = QuerySet("GetReceivingThresholdAssociations");
+            for (int i = 0; i < result.Tables.Count; i++)
+                result.Tables[i].TableName = i == 0 ? "Users" : "Groups";
+            return result;
         }
 
-        /// <summary>Saves the rows of the associations the user changed.</summary>
+        /// <summary>Replaces all links with those the data set holds (the dialog removes an unticked link's row).</summary>
         public virtual void SaveReceivingThresholdAssociations(DataSet Associations)
         {
-            DataTable changes = Associations.Tables.Count > 0 ? Associations.Tables[0].GetChanges() : null;
-            if (changes == null)
-                return;
-            foreach (DataRow row in changes.Rows)
-            {
-                if (row.RowState == DataRowState.Deleted)
-                    continue;
+            Execute("DeleteReceivingThresholdAssociations");
+            foreach (DataRow row in Associations.Tables["Users"].Rows)
+                Execute("SaveReceivingThresholdUserAssociation", "@UserID", row["UserID"], "@ReceivingThresholdID", row["ReceivingThresholdID"]);
+            foreach (DataRow row in Associations.Tables["Groups"].Rows)
                 Execute("SaveReceivingThresholdAssociation", "@GroupID", row["GroupID"], "@ReceivingThresholdID", row["ReceivingThresholdID"]);
-            }
             Associations.AcceptChanges();
         }
         #endregion

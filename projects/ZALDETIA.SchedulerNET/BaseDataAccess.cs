@@ -133,7 +133,7 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>Runs a stored procedure of the scheduler database and returns its result sets.</summary>
-        protected DataSet QuerySet(string procedure, params object[] parameters)
+        protected virtual DataSet QuerySet(string procedure, params object[] parameters)
         {
             using (SqlConnection connection = GetFENMEROConn())
             {
@@ -150,7 +150,7 @@ namespace ZALDETIA.SchedulerNET
             return result.Tables.Count > 0 ? result.Tables[0] : new DataTable();
         }
 
-        protected int Execute(string procedure, params object[] parameters)
+        protected virtual int Execute(string procedure, params object[] parameters)
         {
             using (SqlConnection connection = GetFENMEROConn())
                 return Procedure(connection, procedure, parameters).ExecuteNonQuery();
