@@ -73,8 +73,9 @@ namespace WeltaRiaEditor.Screens.Tests
             var table = new System.Data.DataTable();
             table.Columns.Add("ID", typeof(int));
             table.Columns.Add("DisplayName");
-            table.Rows.Add(1, "Red, \"bright\"");
+            table.Rows.Add(1, " Red, \"bright\"");
             table.Rows.Add(2, null);
+            table.Rows.Add(3, "");
             dataAccess.Answers["GetDataFromNomenclatureTablesAsync"] = System.Threading.Tasks.Task.FromResult(new Dictionary<string, System.Data.DataTable> { { "NomenclatureAnswers", table } });
             dataAccess.Answers["ImportNomenclatureDataIntoDbAsync"] = System.Threading.Tasks.Task.FromResult(new ImportNomenclatureDataIntoDbOperationResult { Success = true });
             var editor = WeltaRiaEditor.Tests.EditorMemory.Editor(dataAccess);
@@ -96,7 +97,8 @@ namespace WeltaRiaEditor.Screens.Tests
             System.IO.File.Delete(zip);
             var inputs = ((IEnumerable<ProcessCSVFileOperationResult>)dataAccess.Calls.Single(c => c.MethodName == "ImportNomenclatureDataIntoDbAsync").Args[1]).ToList();
             Assert.Equal("NomenclatureAnswers", inputs.Single().TableName);
-            Assert.Equal(new[] { "1|Red, \"bright\"", "2|" }, inputs[0].Data.Rows.Cast<System.Data.DataRow>().Select(r => r[0] + "|" + r[1]).ToArray());
+            // NULL and an empty name come back as they were saved.
+            Assert.Equal(new[] { "1| Red, \"bright\"", "2|NULL", "3|" }, inputs[0].Data.Rows.Cast<System.Data.DataRow>().Select(r => r[0] + "|" + (r[1] == DBNull.Value ? "NULL" : r[1])).ToArray());
             Assert.True(restored);
         }
 

@@ -8,7 +8,6 @@ using System.IO.Compression;
 using System.Linq;
 using System.Text;
 using System.Windows.Forms;
-using Microsoft.VisualBasic.FileIO;
 
 namespace WeltaRiaEditor
 {
@@ -139,20 +138,52 @@ namespace WeltaRiaEditor
                 foreach (ZipArchiveEntry entry in zip.Entries.Where(x => x.Name.EndsWith(CSV_EXTENSION, StringComparison.OrdinalIgnoreCase)))
                 {
                     DataTable data = new DataTable(Path.GetFileNameWithoutExtension(entry.Name));
-                    using (TextFieldParser parser = new TextFieldParser(entry.Open(), Encoding.UTF8) { TextFieldType = FieldType.Delimited, HasFieldsEnclosedInQuotes = true })
+                    using (StreamReader reader = new StreamReader(entry.Open(), Encoding.UTF8))
                     {
-                        parser.SetDelimiters(",");
-                        string[] header = parser.ReadFields();
-                        foreach (string column in header ?? new string[0])
-                            data.Columns.Add(column);
-                        while (!parser.EndOfData)
-                            data.Rows.Add(parser.ReadFields().Select(f => f.Length == 0 ? (object)DBNull.Value : f).ToArray());
+                        List<object[]> records = ReadCsv(reader);
+                        foreach (object column in records.Count > 0 ? records[0] : new object[0])
+                            data.Columns.Add(Convert.ToString(column));
+                        foreach (object[] record in records.Skip(1))
+                            data.Rows.Add(record);
                     }
                     Report("Read " + data.Rows.Count + " rows of " + data.TableName + ".");
                     inputs.Add(new ProcessCSVFileOperationResult { TableName = data.TableName, Data = data, Success = true });
                 }
             }
             return inputs;
+        }
+
+        /// <summary>The records of a CSV file that WriteZip wrote: an empty field is NULL, a quoted one ("" too) the text it holds, spaces kept.</summary>
+        private static List<object[]> ReadCsv(TextReader reader)
+        {
+            List<object[]> records = new List<object[]>();
+            List<object> fields = new List<object>();
+            StringBuilder field = new StringBuilder();
+            bool quoted = false, inQuotes = false;
+            for (int c = reader.Read(); c >= 0; c = reader.Read())
+            {
+                if (c == '"' && inQuotes && reader.Peek() == '"')
+                    field.Append((char)reader.Read());
+                else if (c == '"')
+                {
+                    inQuotes = !inQuotes;
+                    quoted = true;
+                }
+                else if (inQuotes || (c != ',' && c != '\r' && c != '\n'))
+                    field.Append((char)c);
+                else if (c != '\r')
+                {
+                    fields.Add(quoted || field.Length > 0 ? (object)field.ToString() : DBNull.Value);
+                    field.Clear();
+                    quoted = false;
+                    if (c == '\n')
+                    {
+                        records.Add(fields.ToArray());
+                        fields.Clear();
+                    }
+                }
+            }
+            return records;
         }
     }
 }
