@@ -46,6 +46,9 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Purchasing", "Vendor Discount Templates", () => { FormVendorDiscountTemplates form = new FormVendorDiscountTemplates(); form.Initialize(m_oDataAccess, Icon); return form; });
             AddScreen("Purchasing", "Free On Board", () => new FormFreeOnBoard(Icon, m_oAppObject, m_oConfig, m_oDataAccess));
             AddScreen("Purchasing", "PO Shipping Methods", () => new FormPOShippingMethod(Icon, m_oAppObject, m_oConfig, m_oDataAccess));
+            // 082's thresholds security, where the configuration uses receiving thresholds (as 082's search shows their filter).
+            if (m_oConfig.EnablePurchaseOrderReceivingThresholds)
+                AddScreen("Purchasing", "Receiving Thresholds Security", () => { FormReceivingThresholdsSecurity form = new FormReceivingThresholdsSecurity(); form.Initialize(m_oDataAccess, Icon); return form; });
             AddScreen("Invoicing", "Invoices", () => { StandardInvoiceControl control = new StandardInvoiceControl(); control.Initialize(m_oAppObject, m_oDataAccess, m_oConfig, Icon); return control; });
             AddScreen("Invoicing", "Credit Invoices", () => { CreditInvoiceControl control = new CreditInvoiceControl(); control.Initialize(m_oAppObject, m_oDataAccess, m_oConfig, Icon); return control; });
             AddScreen("Bar Coding", "Receive Parts", () => { FormReceiveParts form = new FormReceiveParts(); form.Initialize(m_oDataAccess, m_oConfig); return form; });

@@ -75,6 +75,18 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void WithReceivingThresholdsConfiguredTheirSecurityScreenIsOnThePurchasingMenu()
+        {
+            new Encryption().Encrypt("<scheduler><config ProgrammingPointAssembly=\"ZALDETIA.SchedulerNET\" EnablePurchaseOrderReceivingThresholds=\"true\" /></scheduler>", Path.Combine(m_sFolder, "scheduler.config.enc"));
+            FormScheduler window;
+            string error = Program.Start(new[] { "planner", "secret", "_", "SkipAutoloader" }, m_sFolder, out window);
+
+            Assert.Null(error);
+            using (window)
+                Assert.Contains("Purchasing/Receiving Thresholds Security", window.Screens);
+        }
+
+        [Fact]
         public void AWrongPasswordStopsTheStart()
         {
             FormScheduler window;
