@@ -143,14 +143,22 @@ namespace ZALDETIA.Autoloader
                     while (!status.UICreated && uiThread.IsAlive)
                         Thread.Sleep(50);
                 }
-                bool updated = GetApplicationFiles(m_oALThreadHelper, true) && (!pkUpdate || GetPKData(m_oALThreadHelper));
-                if (uiThread == null)
-                    status.Close();
-                else
+                bool updated = false;
+                try
                 {
-                    if (uiThread.IsAlive)
-                        status.BeginInvoke(new Action<bool>(status.CloseFormByDelegateOnly), updated);
-                    uiThread.Join();
+                    updated = GetApplicationFiles(m_oALThreadHelper, true) && (!pkUpdate || GetPKData(m_oALThreadHelper));
+                }
+                finally
+                {
+                    // A download that throws (a file that can't be written) closes the window as a failure too.
+                    if (uiThread == null)
+                        status.Close();
+                    else
+                    {
+                        if (uiThread.IsAlive)
+                            status.BeginInvoke(new Action<bool>(status.CloseFormByDelegateOnly), updated);
+                        uiThread.Join();
+                    }
                 }
                 return (int)(updated ? AutoLoaderCheckExistingRegistryReturnCode.Success : AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred);
             }

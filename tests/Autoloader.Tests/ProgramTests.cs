@@ -293,6 +293,17 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         [Fact]
+        public void Run_WithItsStatusWindow_ThatFailsOnAFileItCannotWrite_ClosesTheWindowWithTheFailure()
+        {
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            // Temp/a.txt is a folder: the download can't write the file and throws.
+            Directory.CreateDirectory(Path.Combine(m_sRoot, "Temp", "a.txt"));
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.ErrorOccurred }, Run("secret", "new content", true, 1, new[] { "BC", "1" }));
+            Assert.Equal(System.Windows.Forms.DialogResult.Abort, Status().StatusResult);
+            Assert.False(Status().Visible);
+        }
+
+        [Fact]
         public void Run_CanceledFromItsStatusWindow_StopsTheDownload()
         {
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
