@@ -83,7 +83,12 @@ namespace ZALDETIA.ApplicationObject
                 LocalDataAccess.SaveClientExtraFields(ClientID, aFields);
             };
             if (Threaded)
-                new System.Threading.Thread(oSync) { IsBackground = true, Name = "SyncClientData" }.Start();
+                new System.Threading.Thread(() =>
+                {
+                    // A failure left to this thread would end the program: the loaded quote stays, the local fields as they were.
+                    try { oSync(); }
+                    catch (Exception ex) { System.Diagnostics.Trace.WriteLine("SyncClientData: " + ex.Message); }
+                }) { IsBackground = true, Name = "SyncClientData" }.Start();
             else
                 oSync();
         }
