@@ -218,7 +218,7 @@ namespace ZALDETIA.Contacts.Tests
             clsApplicationObject app = App("", "CanAssignPricingProfiles,CanOverridePricingProfileValues");
             foreach (bool active in new[] { true, false })
             {
-                PricingProfile saved = new PricingProfile { Overridden = true, StartDate = DateTime.Today.AddDays(active ? -1 : -10), EndDate = active ? DateTime.MinValue : DateTime.Today.AddDays(-1) };
+                PricingProfile saved = new PricingProfile { Overridden = true, StartDate = DateTime.Today.AddDays(active ? -1 : -10), EndDate = active ? DateTime.MaxValue : DateTime.Today.AddDays(-1) };
                 saved.ProfilePreferenceGroups.Add(new clsPreferences { BrandID = 0, GroupName = "General", Name = "Margin", AnswerValue = "20" });
                 ContactPricingProfileControl control = new ContactPricingProfileControl();
                 control.Initialize(app, new PricingProfiles(), null, saved);
