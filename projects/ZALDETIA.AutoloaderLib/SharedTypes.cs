@@ -162,13 +162,16 @@ namespace ZALDETIA.AutoloaderLib
         }
     }
 
-    /// <summary>A set of Braberen schema versions: the highest one published and the local one (-1: none).</summary>
+    /// <summary>
+    /// A set of Braberen schema versions: the highest one published and the local one (-1: none), the next
+    /// version to apply (008 records the highest applied plus 1 and applies the local one to the highest).
+    /// </summary>
     public class VersionsSet
     {
         public int SetNumber { get; set; }
         public int HighestCurrentVersion { get; set; }
         public int LocalCurrentVersion { get; set; }
-        public bool IsLocalOutOfDate { get { return LocalCurrentVersion < HighestCurrentVersion; } }
+        public bool IsLocalOutOfDate { get { return LocalCurrentVersion <= HighestCurrentVersion; } }
     }
 
     public class VersionsSetList : List<VersionsSet>, ICloneable

@@ -125,6 +125,26 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         [Fact]
+        public void Run_AsTheSchedulerStartsIt_ListsASetWhoseLastSchemaVersionIsNotAppliedYet()
+        {
+            // DatabaseVersion keeps the next version to apply (AutoloaderProcess records the last one run plus 1): a local
+            // set 0 at 1, the last version of DBSchemaUpdater.xml, still lacks that version's updates.
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "same");
+            foreach (string file in new[] { "BlankBraberen.sdf", "DBSchemaUpdater.xml" })
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, file), Path.Combine(m_sRoot, file));
+            new AutoloaderLib.AutoloaderLib(m_sRoot);
+            using (var connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(m_sRoot, "Braberen.sdf")))
+            {
+                connection.Open();
+                new System.Data.SQLite.SQLiteCommand("UPDATE DatabaseVersion SET CurrentVersion = 1 WHERE SetNumber = 0", connection).ExecuteNonQuery();
+            }
+            Run("secret", "same", false, 1, new string[0]);
+            Assert.Contains("Braberen DB schema update detected for set 0", Log());
+            Assert.Equal("open", Manifest("BraberenDB", "status"));
+            Assert.Equal("1", Manifest("BraberenDB/set[@number='0']", "localversion"));
+        }
+
+        [Fact]
         public void Run_SignedIn_DownloadsTheOutOfDateFileIntoTemp_AndReportsUpdated()
         {
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
