@@ -34,6 +34,7 @@ namespace WeltaRia.BusinessLogic.Tests
         private class BrandDataAccess : RealProxy
         {
             public IAppDataAccess Self;
+            public int BrandID;
 
             public BrandDataAccess() : base(typeof(IAppDataAccess))
             {
@@ -47,13 +48,14 @@ namespace WeltaRia.BusinessLogic.Tests
                     : call.MethodName == "GetWindow" ? new Window { WrapID = 1, DataAccess = Self, ParadigmPlusAppConfig = AppConfig, LibraryObject = Library, Dimensions = new DimensionList() }
                     : call.MethodName == "GetMullWindowGroup" ? new MullWindowGroups { ID = Guid.NewGuid(), CommonDLL = new VSACommon(), WrappingDLL = new Wrapping() }
                     : call.MethodName == "get_ParadigmPlusAppConfig" ? AppConfig
+                    : call.MethodName == "get_CurrentBrandID" ? (object)BrandID
                     : type.IsValueType && type != typeof(void) ? Activator.CreateInstance(type)
                     : typeof(System.Collections.IList).IsAssignableFrom(type) && type.GetConstructor(Type.EmptyTypes) != null ? Activator.CreateInstance(type) : null;
                 return new ReturnMessage(value, null, 0, call.LogicalCallContext, call);
             }
         }
 
-        private static ConfigurationSessionParameters EditParameters()
+        private static ConfigurationSessionParameters EditParameters(int brandID = 0)
         {
             AWindowGroup configured = new WindowGroup { ParadigmPlusAppConfig = AppConfig, LibraryObject = Library };
             var set = new Windowset { ParentWindowGroup = configured, ParadigmPlusAppConfig = AppConfig, LibraryObject = Library, Name = "Single", DisplayName = "Single", SeriesName = "S100" };
@@ -62,8 +64,8 @@ namespace WeltaRia.BusinessLogic.Tests
             set.Windows.Add(window);
             set.FillWindowsWrap();
             configured.WindowSets.Add(set);
-            var line = new clsLineItemMaster(10) { UnitConfiguration = configured.GetSerialization(false, false, 1, new PKSerializationParams()) };
-            var proxy = new BrandDataAccess();
+            var line = new clsLineItemMaster(10) { UnitConfiguration = configured.GetSerialization(false, false, 1, new PKSerializationParams()), BrandID = brandID };
+            var proxy = new BrandDataAccess { BrandID = brandID };
             var dataAccess = (IAppDataAccess)proxy.GetTransparentProxy();
             proxy.Self = dataAccess;
             return new ConfigurationSessionParameters(null, line, new ConfiguratorAppObject(System.IO.Path.GetTempPath(), AppConfig, null), new clsQuotation(),
@@ -146,6 +148,20 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.True(session.HasEnded);
         }
     
+
+        /// <summary>A line of brand 2 finishes as brand 2's line, at the configurator's PK version (016 and 293 read both to open and check it again).</summary>
+        [Fact]
+        public void AnEditedLineKeepsItsBrandAndTakesTheConfiguratorsPKVersion()
+        {
+            var parameters = EditParameters(2);
+            parameters.VersionInfo.OverallVerionNumber = 5;
+            var session = new ConfigurationSession(parameters, ConfigurationSessionContexts.EditLine);
+
+            Assert.Null(session.FinishLine(FinishTypes.FinishAndExit));
+
+            var line = Assert.Single(session.Parameters.OutputLineItemMasters.Cast<clsLineItemMaster>());
+            Assert.Equal(new[] { 2, 5 }, new[] { line.BrandID, line.ProductKnowledgeVer });
+        }
 
         /// <summary>The finished line's item carries what its unit worked out, as 172's conversion sets it: limitations, lead time, colors, charges, notes, glass count, modifiers and discounts, and a dealer price of the base price and modifiers less the discounts.</summary>
         [Fact]

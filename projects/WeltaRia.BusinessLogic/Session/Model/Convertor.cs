@@ -148,6 +148,8 @@ namespace WeltaRia.BusinessLogic
                 Quantity = windowGroup.Quantity,
                 ConfiguratorID = versionInfo.ConfiguratorID,
                 ConfiguratorVersion = GetConfiguratorVersion(versionInfo, brandID),
+                BrandID = brandID,
+                ProductKnowledgeVer = versionInfo.OverallVerionNumber,
                 PKVersionNumber = pkVersion,
                 InitialConfigurationMethod = configurationMethod,
                 UnitConfiguration = windowGroup.GetSerialization(false, false, pkVersion, new PKSerializationParams()),
