@@ -155,7 +155,7 @@ namespace ZALDETIA.AutoloaderLib
             {
                 connection.Open();
                 foreach (string sql in new[] { "delete from Versions where ConfiguratorID = " + DBFactory.GetGuidSyntax(m_eDataProviderType, configuratorID) + " and PKVersion = @PKVersion",
-                                               "delete from BrandVersions where PKVersion = @PKVersion" })
+                                               "delete from BrandVersions where ConfiguratorType = " + GetConfiguratorType(configuratorID) + " and PKVersion = @PKVersion" })
                 {
                     DbCommand command = DBFactory.GetCommand(m_eDataProviderType, sql, connection);
                     command.Parameters.Add(DBFactory.GetParameter(m_eDataProviderType, "@PKVersion", pkVersion));
