@@ -76,7 +76,7 @@ namespace WeltaRia.ClientApplication
         }
 
         /// <summary>
-        /// Marks the quote's lines whose PK version is not on this machine (MissingPK); the flag
+        /// Marks the quote's lines whose PK version (ProductKnowledgeVer, as 293 checks it) is not on this machine (MissingPK); the flag
         /// is set when a line's PK version is missing or older than the newest installed of its
         /// configurator. Nothing is downloaded here (the autoloader does that), so the check goes on.
         /// </summary>
@@ -88,8 +88,8 @@ namespace WeltaRia.ClientApplication
                 if (line.ConfiguratorID == Guid.Empty)
                     continue;
                 ConfiguratorStruct newest = AppObject.LocalDataAccess.GetNewestVersion(line.ConfiguratorID);
-                line.MissingPK = !AppObject.LocalDataAccess.CheckForPKVersion(line.ConfiguratorID, line.PKVersionNumber, false, false, null);
-                if (line.MissingPK || newest.PKVersion > line.PKVersionNumber)
+                line.MissingPK = !AppObject.LocalDataAccess.CheckForPKVersion(line.ConfiguratorID, line.ProductKnowledgeVer, false, false, null);
+                if (line.MissingPK || newest.PKVersion > line.ProductKnowledgeVer)
                     pkVersionUpdateRequired = true;
             }
             return true;

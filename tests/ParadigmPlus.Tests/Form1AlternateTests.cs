@@ -85,7 +85,7 @@ namespace ParadigmPlus.Tests
             InstallPKVersions(gConfigurator, 5);
             clsQuotation oOlder = SaveQuoteWithLines("Windows");
             oOlder.LineItemMasters[0].ConfiguratorID = gConfigurator;
-            oOlder.LineItemMasters[0].PKVersionNumber = 3;
+            oOlder.LineItemMasters[0].ProductKnowledgeVer = 3;
             clsQuotation oNone = SaveQuoteWithLines("Doors");
             oNone.LineItemMasters[0].ConfiguratorID = Guid.NewGuid();
             foreach (clsQuotation oQuote in new[] { oOlder, oNone })
@@ -102,6 +102,27 @@ namespace ParadigmPlus.Tests
                 Assert.Equal(new[] { oCase.Item2 }, seen.Where(s => s != "Quotes"));
             }
             Assert.Equal(lQuotes, CountLocalQuotes());
+        }
+
+        /// <summary>A line on its configurator's installed PK version is not missing it, whatever its brand's own PK version number: the alternate goes on to its options.</summary>
+        [Fact]
+        public void AnAlternateOfALineOnAnInstalledPKVersionIsOfferedWhateverItsBrandsPKVersionNumber()
+        {
+            Guid gConfigurator = Guid.NewGuid();
+            InstallPKVersions(gConfigurator, 5);
+            clsQuotation oQuote = SaveQuoteWithLines("Windows");
+            oQuote.LineItemMasters[0].ConfiguratorID = gConfigurator;
+            oQuote.LineItemMasters[0].ProductKnowledgeVer = 5;
+            oQuote.LineItemMasters[0].PKVersionNumber = 3;
+            Assert.True(m_oAppObject.LocalDataAccess.AddSmartQuote(oQuote, m_oAppObject.User.UserID, false, LocalQuoteDirtyBit.ZALDETIASync));
+
+            bool bOffered = false;
+            MessageBoxCloser.Answer(() => m_oForm.OnCreateAlternateWithOptions(oQuote.QuotationID, null), oDialog =>
+            {
+                bOffered |= oDialog is FormAlternateQuote;
+                return oDialog is FormAlternateQuote ? DialogResult.Cancel : DialogResult.None;
+            });
+            Assert.True(bOffered);
         }
     }
 }
