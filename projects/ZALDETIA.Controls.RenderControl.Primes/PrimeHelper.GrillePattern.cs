@@ -1,9 +1,10 @@
+using System;
 using System.Collections.Generic;
 using System.Drawing;
 
 namespace ZALDETIA.Controls.RenderControl.Primes
 {
-    // The grille bar routines test a glass outline's line or arc (as the first prime) against a bar's line.
+    // The grille bar routines test a glass outline's line or arc (as the first prime) against a bar's line or arc.
     public partial class PrimeHelper
     {
         public static IntersectPoint DoTheyIntersect(DrawLine LineA, DrawLine LineB, ref PointF IntersectPt1, ref PointF IntersectPt2, ref float IntersectAngle, float Tolerance)
@@ -25,6 +26,15 @@ namespace ZALDETIA.Controls.RenderControl.Primes
             if (points.Count > 1)
                 IntersectPt2 = points[1];
             return points.Count > 1 ? IntersectPoint.OnBoth : points.Count == 1 ? IntersectPoint.OnOne : IntersectPoint.None;
+        }
+
+        /// <summary>As above, for a curved glass edge against a bar's arc: IntersectAngle receives the angle on ArcB of the first crossing found.</summary>
+        public static IntersectPoint DoTheyIntersect(DrawArc ArcA, DrawArc ArcB, ref PointF IntersectPt1, ref PointF IntersectPt2, ref float IntersectAngle, float Tolerance)
+        {
+            IntersectPoint hit = DoTheyIntersect(ArcA, ArcB, ref IntersectPt1, ref IntersectPt2, Tolerance);
+            if (hit != IntersectPoint.None)
+                IntersectAngle = (float)GetAbsoluteAngleInDegrees(ConvertRadiansToDegrees(Math.Atan2(IntersectPt1.Y - ArcB.CenterY, IntersectPt1.X - ArcB.CenterX)));
+            return hit;
         }
 
         /// <summary>Whether Limits holds the point: on its edges too when Inclusive.</summary>

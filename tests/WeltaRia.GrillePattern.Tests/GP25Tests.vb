@@ -1,5 +1,6 @@
 Option Strict Off
 
+Imports System.Drawing
 Imports WeltaRia
 Imports Xunit
 
@@ -74,6 +75,23 @@ Public Class GP25Tests
             Dim [end] = pieces(i).GetEndPoint(), following = pieces((i + 1) Mod pieces.Count).GetStartPoint()
             Assert.True(Math.Abs([end].X - following.X) < 0.001 AndAlso Math.Abs([end].Y - following.Y) < 0.001, $"piece {i} ends at {[end]}, the next starts at {following}")
         Next
+    End Sub
+
+    <Fact>
+    Public Sub ARadiusBarInAHalfRoundPaneEndsOnItsArc()
+        ' A half round pane of radius 20 (its center on the sill at 20,20) and a bar of radius 30 about 20,40 below the
+        ' sill, its middle straight up: the bar crosses only the pane's arc, so both its ends lie on that arc (the
+        ' arc edge was bound to the line-and-arc DoTheyIntersect and threw InvalidCastException).
+        Dim pane As New Glass With {.DOWidth = 40, .DOHeight = 20, .Width = 40, .Height = 20, .GlassShape = WindowTypes.Half_Circle}
+        pane.DOSegments.AddLineSegment(40, 20, 0, 20)
+        pane.DOSegments.Add(New RadiusSegment(20, 20, 20, CSng(Math.PI), CSng(Math.PI)))
+        Dim pattern As Object = RectanglePatternTests.LoadPattern("25", pane)
+        Dim bar As GrilleBar = pattern.GetRadiusGrilleBar(20.0F, 40.0F, 30.0F, CSng(1.5 * Math.PI), 0.75F, pattern.glass(0), Nothing, Nothing, Nothing)
+
+        For Each [end] In {New PointF(bar.DrawStartX, bar.DrawStartY), New PointF(bar.DrawEndX, bar.DrawEndY)}
+            Assert.Equal(20.0, Math.Sqrt((20 - [end].X) ^ 2 + (20 - [end].Y) ^ 2), 2)
+        Next
+        Assert.True(Math.Min(bar.DrawStartX, bar.DrawEndX) < 1 AndAlso Math.Max(bar.DrawStartX, bar.DrawEndX) > 39, $"{bar.DrawStartX} to {bar.DrawEndX}")
     End Sub
 
 End Class
