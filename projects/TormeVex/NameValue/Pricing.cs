@@ -36,15 +36,17 @@ namespace TormeVex.NameValue
         }
 
         /// <summary>
-        /// The quote's grand totals over the top-level lines of its line item masters that are not canceled:
-        /// dealer extended prices; customer extended prices with the quote's sales tax and freight and,
-        /// with a tax code, its surtax (rate times the customer total up to the surtax limit, or the whole
-        /// total when the limit is 0); list prices, the customer list prices when UseCustomerListPriceCodes.
+        /// The quote's grand totals, as 272's harness adds them up, over the top-level lines of its line item
+        /// masters that are not canceled and its setup charges: dealer extended prices with the quote's dealer
+        /// taxes and charges; customer extended prices with the setup charges, the customer's labor (bucket percent
+        /// of the customer price and amount, per unit), the quote's sales tax and freight and, with a tax code,
+        /// its surtax (rate times the lines' customer total up to the surtax limit, or the whole total when the limit is 0);
+        /// list prices, the customer list prices when UseCustomerListPriceCodes.
         /// </summary>
         public static TormeVex.Quotation.QuotePricingTotals GetQuoteTotals(TormeVex.Quotation.clsQuotation Quote, TormeVex.Quotation.QuotePricingParams Params)
         {
             TormeVex.Quotation.QuotePricingTotals oTotals = new TormeVex.Quotation.QuotePricingTotals();
-            double dCustomer = 0;
+            double dCustomer = 0, dCharges = 0;
             foreach (TormeVex.Quotation.clsLineItemMaster oLIM in Quote.LineItemMasters)
             {
                 foreach (TormeVex.Quotation.clsLineItem oLineItem in oLIM.LineItems)
@@ -55,16 +57,20 @@ namespace TormeVex.NameValue
                     }
                     oTotals.DealerGrandTotal += Params.TwoStep ? oLineItem.TwoStepExtendedPrice : oLineItem.DealerExtendedPrice;
                     dCustomer += oLineItem.CustomerExtendedPrice;
+                    dCharges += (oLineItem.LaborBucketPct * oLineItem.CustomerPrice + oLineItem.LaborBucketAmt) * oLineItem.Quantity;
                     oTotals.TotalListPrice += (Params.UseCustomerListPriceCodes ? oLineItem.CustomerListPrice : oLineItem.ListPrice) * oLineItem.Quantity;
                 }
             }
+            oTotals.DealerGrandTotal += Quote.SetupCharges.GetDealerPrice() + Quote.TotalDealerTax1 + Quote.TotalDealerTax2 + Quote.TotalDealerSH + Quote.TotalDealerH + Quote.TotalDealerMisc;
+            dCharges += Quote.SetupCharges.GetCustomerPrice() + Quote.SetupCharges.GetCustomerLaborCharge();
+            oTotals.TotalListPrice += Quote.SetupCharges.GetListPrice();
             double dSurTax = 0;
             if (Params.TaxCode != null)
             {
                 double dLimit = (double)Params.TaxCode.SurTaxLimit;
                 dSurTax = (double)Params.TaxCode.SurTaxRate * (dLimit > 0 ? System.Math.Min(dCustomer, dLimit) : dCustomer);
             }
-            oTotals.CustomerGrandTotal = dCustomer + Quote.TotalSalesTax + dSurTax + Quote.TotalFreightCharges;
+            oTotals.CustomerGrandTotal = dCustomer + dCharges + Quote.TotalSalesTax + dSurTax + Quote.TotalFreightCharges;
             oTotals.DealerGrandTotalWithoutDiscount = oTotals.DealerGrandTotal;
             oTotals.CustomerGrandTotalWithoutDiscount = oTotals.CustomerGrandTotal;
             return oTotals;

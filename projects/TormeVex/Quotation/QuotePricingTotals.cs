@@ -5,9 +5,9 @@ namespace TormeVex.Quotation
     /// <summary>The grand totals of a quote (Pricing.GetQuoteTotals) and the totals of one line item master.</summary>
     public class QuotePricingTotals
     {
-        /// <summary>The dealer extended prices of the quote's lines.</summary>
+        /// <summary>The dealer extended prices of the quote's lines and setup charges with the dealer's taxes and charges.</summary>
         public double DealerGrandTotal { get; set; }
-        /// <summary>The customer extended prices of the quote's lines with the sales tax, surtax and freight.</summary>
+        /// <summary>The customer extended prices of the quote's lines and setup charges with the labor, sales tax, surtax and freight.</summary>
         public double CustomerGrandTotal { get; set; }
         public double TotalListPrice { get; set; }
         /// <summary>The grand totals before the quote's discounts, which GetQuoteTotals does not apply: the same as the totals.</summary>
