@@ -69,6 +69,15 @@ namespace PKTestHarness.Tests
         }
 
         [Fact]
+        public void TheDealerSubtotalIsTheNewLinesDealerPriceTimesItsQuantity()
+        {
+            clsLineItem item = Lines()[0].LineItems[0];
+            var totals = (ZALDETIA.Controls.LineItemControl.LineItemMasterContainer)typeof(FormNewTestHarness).GetField("lineItemMasterContainer", Private).GetValue(m_oForm);
+            Assert.NotEqual(0, item.DealerPrice);
+            Assert.Equal(item.DealerPrice * item.Quantity, totals.SubTotalDealerPrice, 6);
+        }
+
+        [Fact]
         public void TheCustomerTotalTakesEachLineItemsFreightLaborAndTaxOnItsExtendedPrice()
         {
             clsLineItem item = Lines()[0].LineItems[0];

@@ -176,6 +176,8 @@ namespace WeltaRia.BusinessLogic
                 {
                     item.Number = nextMinorLineNumber++;
                 }
+                // The extended dealer price is the unit's price times its quantity, as 240's conversion sets it (the harness and the quote totals add it up).
+                item.DealerExtendedPrice = item.DealerPrice * item.Quantity;
                 line.LineItems.Add(item);
             }
 
