@@ -93,6 +93,21 @@ namespace ZALDETIA.UpdatePK.Tests
         }
 
         [Fact]
+        public void ChangingALinesQuantity_ExtendsItsLineItemsPricesToTheNewQuantity()
+        {
+            clsLineItemMaster line = Line(1, 2);
+            clsLineItem item = line.LineItems[0];
+            item.DealerPrice = 100;
+            item.DealerExtendedPrice = 400;
+            item.CustomerPrice = 150;
+            item.CustomerExtendedPrice = 600;
+
+            Editor("").ChangeQuantityWithMaxCheck(Quote(line), 3, line, null, false, 0, false, false, out EditItemSharedResults results);
+
+            Assert.Equal(new[] { 600.0, 900.0 }, new[] { item.DealerExtendedPrice, item.CustomerExtendedPrice });
+        }
+
+        [Fact]
         public void AQuantityOfZeroOrALockedLinesChange_IsRefused()
         {
             clsLineItemMaster line = Line(1, 2);

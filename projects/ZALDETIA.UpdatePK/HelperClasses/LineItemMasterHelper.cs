@@ -67,17 +67,25 @@ namespace ZALDETIA.HelperClasses
             return true;
         }
 
-        /// <summary>Sets the quantity of one line item, or of the line with its line items at their multipliers.</summary>
+        /// <summary>Sets the quantity of one line item, or of the line with its line items at their multipliers; their extended prices follow it.</summary>
         public static void SetLineItemMasterQuantity(clsLineItemMaster line, clsLineItem lineItem, float quantity, clsApplicationObject appObject, clsQuotation quote, AProgrammingPoints programmingPoints)
         {
             if (lineItem != null)
             {
-                lineItem.Quantity = quantity;
+                SetQuantity(lineItem, quantity);
                 return;
             }
             line.Quantity = quantity;
             foreach (clsLineItem item in line.LineItems)
-                item.Quantity = item.Multiplier != 0 ? quantity * item.Multiplier : quantity;
+                SetQuantity(item, item.Multiplier != 0 ? quantity * item.Multiplier : quantity);
+        }
+
+        // The extended prices are the unit prices times the quantity (the quote's totals add them up).
+        private static void SetQuantity(clsLineItem item, float quantity)
+        {
+            item.Quantity = quantity;
+            item.DealerExtendedPrice = item.DealerPrice * quantity;
+            item.CustomerExtendedPrice = item.CustomerPrice * quantity;
         }
 
         /// <summary>Reprices a line the configurator requantified; true when its quantity changed.</summary>
