@@ -174,6 +174,20 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.NotNull(item.SerializedDrawingPrimes);
         }
 
+        /// <summary>The finished line's item is the line's quantity of units (a one-item line takes its quantity from its item, as 293 reads it), its dealer price extended by it.</summary>
+        [Fact]
+        public void AFinishedLinesItemTakesTheLinesQuantityAndItsDealerPriceExtendedByIt()
+        {
+            var session = EditLineOfOneWindow();
+            Assert.True(session.TrySetQuantity(2, true, out _, true));
+            session.WindowGroup.mullWindowGroups[0].CommonDLL.BasePrice = 200;
+
+            Assert.Null(session.FinishLine(FinishTypes.FinishAndExit));
+
+            clsLineItem item = Assert.Single(Assert.Single(session.Parameters.OutputLineItemMasters.Cast<clsLineItemMaster>()).LineItems);
+            Assert.Equal(new[] { 2.0, 400.0 }, new[] { item.Quantity, item.DealerExtendedPrice });
+        }
+
         /// <summary>Build more (172's NewQuickProject): the unchanged edited line is finished, then a copy of it for each line asked for, with its quantity and room.</summary>
         [Fact]
         public void BuildMoreMakesACopyOfTheEditedLineForEachLineAskedFor()

@@ -176,7 +176,9 @@ namespace WeltaRia.BusinessLogic
                 {
                     item.Number = nextMinorLineNumber++;
                 }
-                // The extended dealer price is the unit's price times its quantity, as 240's conversion sets it (the harness and the quote totals add it up).
+                // Each item is the line's quantity of units (a one-item line takes its quantity from its item, as 293 and 272 read it),
+                // its extended dealer price its price times that quantity, as 240's conversion sets it (the harness and the quote totals add it up).
+                item.Quantity = line.Quantity;
                 item.DealerExtendedPrice = item.DealerPrice * item.Quantity;
                 line.LineItems.Add(item);
             }
