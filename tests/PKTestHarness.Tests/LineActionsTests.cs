@@ -78,6 +78,33 @@ namespace PKTestHarness.Tests
         }
 
         [Fact]
+        public void TheQuarterInchDrawingIsSavedAtAQuarterInchToTheFoot()
+        {
+            clsLineItemMaster line = Lines()[0];
+            line.LineItems[0].SpecialOrderUnit = false;
+            var drawing = new ZALDETIA.Controls.RenderControl.Primes.PrimeContainer();
+            drawing.AddPrime(new ZALDETIA.Controls.RenderControl.Primes.DrawLine(0, 0, 900, 1500));
+            line.SerializedDrawingPrimes = new ZALDETIA.Controls.RenderControl.PrimeConverter().ConvertPrimeToStream(new System.Collections.ArrayList { drawing });
+            string file = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid() + ".bmp");
+            var menuItem = (ToolStripItem)typeof(FormNewTestHarness).GetField("menuItem14Save", Private).GetValue(m_oForm);
+
+            // The save dialog: its file name box, then Save.
+            MessageBoxCloser.Answer(() => menuItem.PerformClick(), dialog =>
+            {
+                Func<Control, IEnumerable<Control>> all = null;
+                all = c => c.Controls.Cast<Control>().SelectMany(child => new[] { child }.Concat(all(child)));
+                all(dialog).OfType<ComboBox>().First(c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = file;
+                ((Button)dialog.AcceptButton).PerformClick();
+                return DialogResult.OK;
+            });
+
+            // The harness's back end measures in millimetres here: a unit 900 by 1500 mm (304.8 a foot) is 0.74 by 1.23 inches, 70.9 by 118.1 dots at 96 an inch.
+            using (var image = System.Drawing.Image.FromFile(file))
+                Assert.Equal(new[] { 71, 119 }, new[] { image.Width, image.Height });
+            System.IO.File.Delete(file);
+        }
+
+        [Fact]
         public void TheCustomerTotalTakesEachLineItemsFreightLaborAndTaxOnItsExtendedPrice()
         {
             clsLineItem item = Lines()[0].LineItems[0];

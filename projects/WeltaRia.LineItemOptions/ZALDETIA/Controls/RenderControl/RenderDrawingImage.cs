@@ -8,7 +8,8 @@ namespace ZALDETIA.Controls.RenderControl
     public static class RenderDrawingImage
     {
         /// <summary>
-        /// The drawing on a white bitmap at the scale (pixels per unit of measure, uom units to the drawing's one): as large as
+        /// The drawing on a white bitmap at the scale (inches on the page to the foot, a foot being uom of the drawing's units:
+        /// 272's quarter inch to the foot is 0.25 with 12 for inches, 304.8 for millimetres), at the bitmap's 96 dots an inch: as large as
         /// the primes' limits, at least one pixel each way; the stand-in renderer draws on it as DrawOnMe does.
         /// </summary>
         public static Image DrawOnMe(this RenderDrawing renderer, bool fitToSize, bool antiAlias, double scale, double uom)
@@ -17,7 +18,7 @@ namespace ZALDETIA.Controls.RenderControl
             if (renderer.PrimeContainers != null)
                 foreach (PrimeContainer container in renderer.PrimeContainers)
                     limits = limits.IsEmpty ? container.Limits : RectangleF.Union(limits, container.Limits);
-            double factor = uom == 0 ? scale : scale / uom;
+            double factor = (uom == 0 ? scale : scale / uom) * 96;
             int width = Math.Max(1, (int)Math.Ceiling(limits.Width * factor));
             int height = Math.Max(1, (int)Math.Ceiling(limits.Height * factor));
             Bitmap image = new Bitmap(width, height);
