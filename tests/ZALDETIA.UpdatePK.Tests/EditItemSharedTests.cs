@@ -59,6 +59,28 @@ namespace ZALDETIA.UpdatePK.Tests
             Assert.True(results.QuoteSetDirty && results.DisplayQuote);
         }
 
+        private class KeepingDeletedLines : ProgrammingPoints
+        {
+            public override bool LineItemDeleteCanDelete(LineItemMasterRelatedParams param) { return false; }
+        }
+
+        [Fact]
+        public void ALineDeletedButKeptInTheQuote_IsLeftOutOfItsTotals()
+        {
+            clsQuotation quote = Quote(Line(1, 1), Line(2, 1));
+            foreach (clsLineItemMaster line in quote.LineItemMasters)
+                line.LineItems[0].DealerExtendedPrice = line.LineItems[0].CustomerExtendedPrice = 100;
+            Directory.CreateDirectory(m_sFolder);
+            File.WriteAllText(Path.Combine(m_sFolder, clsApplicationConfiguration.IPConfigFileName), "<config><settings /></config>");
+            var appObject = new clsApplicationObject { User = new clsUser(), AppConfig = new clsApplicationConfiguration(m_sFolder) };
+
+            new EditItemShared(appObject, new KeepingDeletedLines(), null).DeleteItem(quote, quote.LineItemMasters[1], null, 0, out EditItemSharedResults results);
+
+            // As SimpleQuoteOperations prices the quote before its save.
+            TormeVex.Quotation.QuotePricingTotals totals = TormeVex.NameValue.Pricing.GetQuoteTotals(quote, new QuotePricingParams());
+            Assert.Equal(new[] { 100.0, 100.0 }, new[] { totals.DealerGrandTotal, totals.CustomerGrandTotal });
+        }
+
         [Fact]
         public void ALockedLineOrOneWithoutItsPK_IsNotDeleted_AndTheUserIsTold()
         {

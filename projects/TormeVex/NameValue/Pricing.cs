@@ -36,7 +36,7 @@ namespace TormeVex.NameValue
         }
 
         /// <summary>
-        /// The quote's grand totals over the top-level lines of its line item masters that are not canceled:
+        /// The quote's grand totals over the top-level lines of its line item masters that are not canceled or deleted (as 044 and 083 take a live line):
         /// dealer extended prices; customer extended prices with the quote's sales tax and freight and,
         /// with a tax code, its surtax (rate times the customer total up to the surtax limit, or the whole
         /// total when the limit is 0); list prices, the customer list prices when UseCustomerListPriceCodes.
@@ -49,7 +49,7 @@ namespace TormeVex.NameValue
             {
                 foreach (TormeVex.Quotation.clsLineItem oLineItem in oLIM.LineItems)
                 {
-                    if (oLineItem.Canceled == TormeVex.Quotation.CanceledStatus.Canceled)
+                    if (oLineItem.Canceled == TormeVex.Quotation.CanceledStatus.Canceled || oLineItem.Deleted || oLIM.Deleted)
                     {
                         continue;
                     }

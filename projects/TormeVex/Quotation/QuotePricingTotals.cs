@@ -15,7 +15,7 @@ namespace TormeVex.Quotation
         public double CustomerGrandTotalWithoutDiscount { get; set; }
 
         /// <summary>
-        /// The totals of a line item master's top-level lines that are not canceled: list price times
+        /// The totals of a line item master's top-level lines that are not canceled or deleted: list price times
         /// quantity, customer extended prices, two-step extended prices (the extended dealer prices of a
         /// two-step user, who is the dealer on such a line); then dealer extended (A), dealer (B), list
         /// (C), customer (D) and two-step (E) unit prices. HasExceptionPricing tells whether a line's
@@ -31,7 +31,7 @@ namespace TormeVex.Quotation
             HasExceptionPricing = false;
             foreach (clsLineItem oLineItem in LIM.LineItems)
             {
-                if (oLineItem.Canceled == CanceledStatus.Canceled
+                if (oLineItem.Canceled == CanceledStatus.Canceled || oLineItem.Deleted
                     || (SpecialOrderTBD != SpecialOrderBeforePricingSetDisplayTBD.Disabled && oLineItem.SpecialOrderUnit && oLineItem.DealerPrice == 0))
                 {
                     continue;
