@@ -59,6 +59,28 @@ namespace ZALDETIA.UpdatePK.Tests
             Assert.True(results.QuoteSetDirty && results.DisplayQuote);
         }
 
+        private class KeepingDeletedLines : ProgrammingPoints
+        {
+            public override bool LineItemDeleteCanDelete(LineItemMasterRelatedParams param) { return false; }
+        }
+
+        [Fact]
+        public void ALineDeletedButKeptInTheQuote_IsLeftOutOfItsTotals()
+        {
+            clsQuotation quote = Quote(Line(1, 1), Line(2, 1));
+            foreach (clsLineItemMaster line in quote.LineItemMasters)
+                line.LineItems[0].DealerExtendedPrice = line.LineItems[0].CustomerExtendedPrice = 100;
+            Directory.CreateDirectory(m_sFolder);
+            File.WriteAllText(Path.Combine(m_sFolder, clsApplicationConfiguration.IPConfigFileName), "<config><settings /></config>");
+            var appObject = new clsApplicationObject { User = new clsUser(), AppConfig = new clsApplicationConfiguration(m_sFolder) };
+
+            new EditItemShared(appObject, new KeepingDeletedLines(), null).DeleteItem(quote, quote.LineItemMasters[1], null, 0, out EditItemSharedResults results);
+
+            // As SimpleQuoteOperations prices the quote before its save.
+            TormeVex.Quotation.QuotePricingTotals totals = TormeVex.NameValue.Pricing.GetQuoteTotals(quote, new QuotePricingParams());
+            Assert.Equal(new[] { 100.0, 100.0 }, new[] { totals.DealerGrandTotal, totals.CustomerGrandTotal });
+        }
+
         [Fact]
         public void ALockedLineOrOneWithoutItsPK_IsNotDeleted_AndTheUserIsTold()
         {
@@ -90,6 +112,21 @@ namespace ZALDETIA.UpdatePK.Tests
             Assert.Equal(3, line.Quantity);
             Assert.Equal(6, line.LineItems[0].Quantity);
             Assert.Equal(new[] { line.LineItemMasterID }, results.QuantityChangedLines);
+        }
+
+        [Fact]
+        public void ChangingALinesQuantity_ExtendsItsLineItemsPricesToTheNewQuantity()
+        {
+            clsLineItemMaster line = Line(1, 2);
+            clsLineItem item = line.LineItems[0];
+            item.DealerPrice = 100;
+            item.DealerExtendedPrice = 400;
+            item.CustomerPrice = 150;
+            item.CustomerExtendedPrice = 600;
+
+            Editor("").ChangeQuantityWithMaxCheck(Quote(line), 3, line, null, false, 0, false, false, out EditItemSharedResults results);
+
+            Assert.Equal(new[] { 600.0, 900.0 }, new[] { item.DealerExtendedPrice, item.CustomerExtendedPrice });
         }
 
         [Fact]

@@ -37,11 +37,11 @@ namespace TormeVex.NameValue
 
         /// <summary>
         /// The quote's grand totals, as 272's harness adds them up, over the top-level lines of its line item
-        /// masters that are not canceled and its setup charges: dealer extended prices with the quote's dealer
-        /// taxes and charges; customer extended prices with the setup charges, the customer's labor (bucket percent
-        /// of the customer price and amount, per unit), the quote's sales tax and freight and, with a tax code,
-        /// its surtax (rate times the lines' customer total up to the surtax limit, or the whole total when the limit is 0);
-        /// list prices, the customer list prices when UseCustomerListPriceCodes.
+        /// masters that are not canceled or deleted (as 044 and 083 take a live line) and its setup charges: dealer
+        /// extended prices with the quote's dealer taxes and charges; customer extended prices with the setup charges,
+        /// the customer's labor (bucket percent of the customer price and amount, per unit), the quote's sales tax and
+        /// freight and, with a tax code, its surtax (rate times the lines' customer total up to the surtax limit, or the
+        /// whole total when the limit is 0); list prices, the customer list prices when UseCustomerListPriceCodes.
         /// </summary>
         public static TormeVex.Quotation.QuotePricingTotals GetQuoteTotals(TormeVex.Quotation.clsQuotation Quote, TormeVex.Quotation.QuotePricingParams Params)
         {
@@ -51,7 +51,7 @@ namespace TormeVex.NameValue
             {
                 foreach (TormeVex.Quotation.clsLineItem oLineItem in oLIM.LineItems)
                 {
-                    if (oLineItem.Canceled == TormeVex.Quotation.CanceledStatus.Canceled)
+                    if (oLineItem.Canceled == TormeVex.Quotation.CanceledStatus.Canceled || oLineItem.Deleted || oLIM.Deleted)
                     {
                         continue;
                     }
