@@ -82,7 +82,8 @@ namespace WeltaRia
                 AMullWindowGroup unit = mullWindowGroups.Find(g => g.Windows.Count > 0 && g.Windows[0].ID == FirstWindowID(node));
                 if (unit == null)
                     continue;
-                unit.ID = Id(node, "id", unit.ID);
+                // With NewLineItemIDs (a copy) the unit keeps its new ID: the saved one is its source's line item ID.
+                unit.ID = NewLineItemIDs ? unit.ID : Id(node, "id", unit.ID);
                 foreach (XmlNode groupNode in Items(node, "questiongroups", "questiongroup"))
                 {
                     QuestionGroup group = unit.WrappingDLL?.QuestionGroups.Find(g => g.ID == Id(groupNode, "id", Guid.Empty));

@@ -243,6 +243,33 @@ namespace ZALDETIA.CallOldParadigm.Tests
             }
         }
 
+        /// <summary>A copied line run through its configurator (016's UpdateLIMForCopy, as a quote's copy updates its lines) keeps the copy's own line item IDs, not its source's.</summary>
+        [Fact]
+        public void ACopiedLineUpdatedForTheCopyKeepsNewLineItemIDs()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
+            try
+            {
+                CallConfigurator callConfigurator = ConfiguratorOverABrand(folder, pkRoot);
+                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
+                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
+                Guid source = parameters.LineItemMaster.LineItems[0].LineItemID;
+                WeltaRia.CallConfiguratorCopyParams copy = new WeltaRia.CallConfiguratorCopyParams { LineItemMaster = parameters.LineItemMaster.SmartClone(2) };
+
+                Assert.True(callConfigurator.UpdateLIMForCopy(copy), copy.ErrorMessage);
+                Assert.Single(copy.LineItemMaster.LineItems);
+                Assert.NotEqual(source, copy.LineItemMaster.LineItems[0].LineItemID);
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
+            }
+        }
+
         [Fact]
         public void TheBOMOfASavedLineListsItsUnit()
         {
