@@ -9,10 +9,11 @@ namespace TormeVex.Quotation
             return specialHeaderData.TryGetValue(name, out text) ? text : string.Empty;
         }
 
-        /// <summary>Takes the line out of the quote, so that the quote is saved without it.</summary>
+        /// <summary>Takes the line out of the quote and lists it for deletion, which the server's save (091's SaveQuote) reads.</summary>
         public void DeleteLineItemMaster(clsLineItemMaster line)
         {
-            LineItemMasters.Remove(line);
+            if (LineItemMasters.Remove(line))
+                LineItemMasterListToDelete.Add(line);
         }
     }
 }

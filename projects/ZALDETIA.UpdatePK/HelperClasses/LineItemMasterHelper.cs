@@ -39,10 +39,10 @@ namespace ZALDETIA.HelperClasses
             return line.LineItems.Count > 0 && line.LineItems[0].ConfiguratorType == ConfiguratorTypes.ChargeLine && line.CreatedByInternalUser != appObject.User.Manufacturer;
         }
 
-        /// <summary>Removes the line from the quote, renumbering the rest when asked.</summary>
+        /// <summary>Removes the line from the quote (listed for the save's deletion), renumbering the rest when asked.</summary>
         public static void DeleteItemGuts(clsQuotation quote, clsLineItemMaster line, bool suppressUI, bool resetNumbers)
         {
-            quote.LineItemMasters.RemoveAll(master => master.LineItemMasterID == line.LineItemMasterID);
+            quote.LineItemMasters.FindAll(master => master.LineItemMasterID == line.LineItemMasterID).ForEach(quote.DeleteLineItemMaster);
             if (resetNumbers)
                 quote.ResetLineItemMasterNumber();
         }
