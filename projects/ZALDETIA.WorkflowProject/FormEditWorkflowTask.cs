@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Windows.Forms;
 using TormeVex;
 using WorkflowProjectResource;
@@ -99,22 +100,33 @@ namespace ZALDETIA.WorkflowProject
         private void Save()
         {
             DateTime start = m_dtpStart.Value.Date;
-            if (m_alUnavailableDates.Exists(date => date.Date == start) &&
+            int length = (int)m_numLength.Value, unavailableDays = 0;
+            Func<DateTime, bool> unavailable = day => m_alUnavailableDates.Exists(date => date.Date == day);
+            // Any of the task's days, not only its first, may fall on an unavailable date.
+            if (Enumerable.Range(0, length).Any(day => unavailable(start.AddDays(day))) &&
                 ZALDETIABox.Show(Strings.WouldYouLikeToAdjustThisTaskAroundTheUnavailableDates, Strings.TheDatesSelectedForThisTaskFallOnUnavialableDates, MessageBoxButtons.YesNo) == DialogResult.Yes)
             {
-                while (m_alUnavailableDates.Exists(date => date.Date == start))
+                while (unavailable(start))
                     start = start.AddDays(1);
+                // Its working days go on past each unavailable day among them, as the workflow counts them.
+                for (int worked = 0; worked < length; )
+                {
+                    if (unavailable(start.AddDays(worked + unavailableDays)))
+                        unavailableDays++;
+                    else
+                        worked++;
+                }
             }
             WorkflowGroup oGroup = m_cmbGroup.SelectedItem as WorkflowGroup;
             if (oGroup != null)
                 m_oTask.GroupID = oGroup.GroupID;
             m_oTask.Notes = m_txtNotes.Text;
-            int length = (int)m_numLength.Value;
             if (m_bIsAdHoc)
             {
                 m_oTask.StartDate = start;
                 m_oTask.StartDay = (start - m_oQuote.StartDate.Date).Days;
                 m_oTask.Length = length;
+                m_oTask.UnavailableDays = unavailableDays;
                 DialogResult = DialogResult.OK;
             }
             else if (start != m_oTask.StartDate.Date || length != m_oTask.Length)

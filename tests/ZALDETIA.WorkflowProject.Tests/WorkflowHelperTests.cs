@@ -283,6 +283,32 @@ namespace ZALDETIA.WorkflowProject.Tests
             Assert.Empty(info.Notifications);
         }
 
+        [Fact]
+        public void ViewTaskInfo_AnAdHocTaskMovedOverAnUnavailableDayWorksPastItAndLengthensTheWorkflow()
+        {
+            m_oApp.User.SecurityXML = "<ZALDETIASecurity><WorkflowAdmin value=\"1\" /><WorkflowCanModifyQuote value=\"1\" /></ZALDETIASecurity>";
+            QuoteWFInfo info = Build.Info(Today, 10);
+            QuoteTask task = Build.Task(info, 1, Today, 1, QuoteTaskStatuses.Active);
+            task.IsAdHoc = true;
+            m_oServer.UnavailableDates.Add(Today.AddDays(9));
+
+            List<string> dialogs = MessageBoxCloser.Answer(() => Assert.True(Helper().ViewTaskInfo(info, task, false)), dialog =>
+            {
+                if (!(dialog is FormEditWorkflowTask))
+                    return DialogResult.Yes;
+                Controls(dialog).OfType<DateTimePicker>().Single().Value = Today.AddDays(8);
+                Controls(dialog).OfType<NumericUpDown>().Single().Value = 2;
+                // Clicked once this answer returns: OK asks its own question.
+                Button ok = Controls(dialog).OfType<Button>().First(button => button.Text == "OK");
+                dialog.BeginInvoke(new Action(ok.PerformClick));
+                return DialogResult.None;
+            });
+
+            // Two working days from day 8 over the unavailable day 9 end on day 10, past the workflow's last day.
+            Assert.Equal(2, dialogs.Count);
+            Assert.Equal(new object[] { 1, Today.AddDays(10), 11 }, new object[] { task.UnavailableDays, task.EndDate, info.TotalDays });
+        }
+
         private static IEnumerable<Control> Controls(Control parent)
         {
             foreach (Control child in parent.Controls)
