@@ -54,8 +54,9 @@ namespace TormeVex
 
         public override void InitializeEditingControl(int rowIndex, object initialFormattedValue, DataGridViewCellStyle dataGridViewCellStyle)
         {
-            base.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle);
+            // Not the text box cell's own set-up: under Mono it puts its text box in the picker's place.
             CalendarEditingControl picker = (CalendarEditingControl)DataGridView.EditingControl;
+            picker.EditingControlDataGridView = DataGridView;
             CalendarColumn column = OwningColumn as CalendarColumn;
             if (column != null)
             {
@@ -89,7 +90,7 @@ namespace TormeVex
 
         public object EditingControlFormattedValue
         {
-            get { return ShowCheckBox && !Checked ? string.Empty : Value.ToShortDateString(); }
+            get { return ShowCheckBox && !Checked ? string.Empty : Value.ToString(Format == DateTimePickerFormat.Custom ? CustomFormat : "d"); }
             set
             {
                 DateTime date;

@@ -1,4 +1,5 @@
 using System;
+using System.Data;
 using System.Collections;
 using System.Collections.Generic;
 using System.IO;
@@ -155,6 +156,30 @@ namespace ZALDETIA.SchedulerNET.Tests
             search.Dispose();
             Assert.Contains("Need to select one or more customers!", dialogs);
             Assert.Equal(new[] { "search Received Range 2 dates, clients Include, zones None" }, m_oData.Writes);
+        }
+
+        [Fact]
+        public void AnEtaEditedInTheDropEtaGridKeepsItsTimeOfDay()
+        {
+            Control screen = m_oWindow.OpenScreen("Shipping/Drop ETA");
+            DataGridView grid = Find<DataGridView>(screen, "dgvETA");
+            DataTable rows = new DataTable();
+            foreach (DataGridViewColumn column in grid.Columns)
+                rows.Columns.Add(column.DataPropertyName, column.Name == "colWOGShippingETA" ? typeof(DateTime) : typeof(string));
+            rows.Columns.Add("WOGDropNumberInt", typeof(int));
+            rows.Rows.Add(rows.NewRow());
+            // As the screen's search leaves its rows.
+            screen.GetType().GetField("m_oDataPerWOG", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(screen, rows);
+            grid.DataSource = rows;
+            DateTime eta = DateTime.Today.AddDays(1).AddHours(14).AddMinutes(30);
+
+            grid.CurrentCell = grid.Rows[0].Cells["colWOGShippingETA"];
+            // The grid edits a cell as it is entered.
+            Assert.True(grid.IsCurrentCellInEditMode);
+            ((DateTimePicker)grid.EditingControl).Value = eta;
+            Assert.True(grid.EndEdit());
+
+            Assert.Equal(eta, rows.Rows[0]["WOGShippingETA"]);
         }
 
         [Fact]
