@@ -31,6 +31,8 @@ namespace WeltaRia.ClientApplication
             {
                 if (!bQuiet)
                     MessageBox.Show("Sign-in failed: " + eLoginState, "ParadigmPlus", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                else
+                    Console.Error.WriteLine("Sign-in failed: " + eLoginState);
                 return 1;
             }
 

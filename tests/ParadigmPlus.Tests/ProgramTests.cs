@@ -74,7 +74,19 @@ namespace ParadigmPlus.Tests
         [Fact]
         public void AWrongPasswordIsRefused()
         {
-            Assert.Equal(1, Program.Main(new[] { "demo", "wrong", "CS" }));
+            // Base Camp's quiet run has no window to show why: the reason goes to the error stream.
+            StringWriter oError = new StringWriter();
+            TextWriter oStandardError = Console.Error;
+            Console.SetError(oError);
+            try
+            {
+                Assert.Equal(1, Program.Main(new[] { "demo", "wrong", "CS" }));
+            }
+            finally
+            {
+                Console.SetError(oStandardError);
+            }
+            Assert.Contains("Sign-in failed: BadUserNameOrPassword", oError.ToString());
             LoginState eState;
             Assert.Null(Program.SignIn(new clsApplicationConfiguration(null), "demo", "wrong", out eState));
             Assert.Equal(LoginState.BadUserNameOrPassword, eState);
