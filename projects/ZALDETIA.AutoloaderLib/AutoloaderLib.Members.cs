@@ -155,10 +155,12 @@ namespace ZALDETIA.AutoloaderLib
             {
                 connection.Open();
                 foreach (string sql in new[] { "delete from Versions where ConfiguratorID = " + DBFactory.GetGuidSyntax(m_eDataProviderType, configuratorID) + " and PKVersion = @PKVersion",
-                                               "delete from BrandVersions where ConfiguratorType = " + GetConfiguratorType(configuratorID) + " and PKVersion = @PKVersion" })
+                                               "delete from BrandVersions where ConfiguratorType = @ConfiguratorType and PKVersion = @PKVersion" })
                 {
                     DbCommand command = DBFactory.GetCommand(m_eDataProviderType, sql, connection);
                     command.Parameters.Add(DBFactory.GetParameter(m_eDataProviderType, "@PKVersion", pkVersion));
+                    if (sql.Contains("@ConfiguratorType"))
+                        command.Parameters.Add(DBFactory.GetParameter(m_eDataProviderType, "@ConfiguratorType", GetConfiguratorType(configuratorID)));
                     command.ExecuteNonQuery();
                 }
             }
