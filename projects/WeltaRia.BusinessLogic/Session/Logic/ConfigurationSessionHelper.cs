@@ -72,7 +72,7 @@ namespace WeltaRia.BusinessLogic
             bool inSubconfigurator, string topInfo)
         {
             var first = lim.FirstLineOrNull;
-            wasBooked = first != null && first.OrderDate != DateTime.MinValue;
+            wasBooked = lim.LineItemWasBooked();
             specialOrderStatus = first == null ? SpecialOrderStatus.None : first.specialOrderStatus;
 
             if (inSubconfigurator || specialOrderStatus == SpecialOrderStatus.None)
