@@ -165,7 +165,7 @@ namespace ZALDETIA.SchedulerNET
                     if (row.RowState == DataRowState.Deleted)
                         Execute("DeleteUnitOfMeasure", "@UnitID", row["UnitID", DataRowVersion.Original]);
                     else
-                        Execute("SaveUnitOfMeasure", changes.Columns.Cast<DataColumn>().SelectMany(c => new[] { "@" + c.ColumnName, row[c] }).ToArray());
+                        Execute("SaveUnitOfMeasure", RowParameters(row));
                 }
             }
             Units.AcceptChanges();
@@ -254,7 +254,7 @@ namespace ZALDETIA.SchedulerNET
             if (changes != null)
             {
                 foreach (DataRow row in changes.Rows)
-                    Execute("SavePurchaseLot", changes.Columns.Cast<DataColumn>().SelectMany(c => new[] { "@" + c.ColumnName, row[c] }).ToArray());
+                    Execute("SavePurchaseLot", RowParameters(row));
             }
             PurchaseLots.AcceptChanges();
         }

@@ -3,6 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
+using System.Linq;
 using System.Reflection;
 using TormeVex;
 using TormeVex.Quotation;
@@ -154,6 +155,12 @@ namespace ZALDETIA.SchedulerNET
         {
             using (SqlConnection connection = GetFENMEROConn())
                 return Procedure(connection, procedure, parameters).ExecuteNonQuery();
+        }
+
+        /// <summary>The row's columns as a procedure's parameters, each named by its column.</summary>
+        protected static object[] RowParameters(DataRow row)
+        {
+            return row.Table.Columns.Cast<DataColumn>().SelectMany(c => new[] { "@" + c.ColumnName, row[c] }).ToArray();
         }
 
         protected virtual object Scalar(string procedure, params object[] parameters)
