@@ -1,8 +1,13 @@
 using System;
+using System.Collections;
 using System.Collections.Generic;
 using System.Data;
+using System.IO;
 using System.Linq;
 using System.Windows.Forms;
+using Moq;
+using TormeVex;
+using ZALDETIA.IDataAccess;
 using ZALDETIA.SchedulerNET.Invoicing;
 using Xunit;
 
@@ -68,6 +73,41 @@ namespace ZALDETIA.SchedulerNET.Tests
 
                 Assert.Equal(new[] { "bills@example.com", "555-0101" }, invoices.Items.Cast<ListViewItem>().Select(i => i.SubItems[1].Text));
             }
+        }
+    
+        private class NoSubreports : RecordingDataAccess
+        {
+            public override ArrayList GetAllActiveReportsForReportTypeAndAllSubreports(SchedulerActiveReportTypes Type) { return new ArrayList(); }
+        }
+
+        [Fact]
+        public void AnInvoiceTheClientTakesByEmailIsQueuedToTheAddressTypedAsItsEmail()
+        {
+            RecordingDataAccess config = RecordingDataAccess.Configured("");
+            NoSubreports data = new NoSubreports();
+            data.Initialize("", "", "", Guid.Empty, config.SchedulerConfiguration, null, "");
+            Mock<ARemoteDataAccessSQL> server = new Mock<ARemoteDataAccessSQL>();
+            FaxQueueData queued = null;
+            server.Setup(s => s.SaveFaxQueueData(It.IsAny<FaxQueueData>())).Callback<FaxQueueData>(f => queued = f);
+            ZALDETIA.ApplicationObject.clsApplicationObject app = new ZALDETIA.ApplicationObject.clsApplicationObject { User = new ZALDETIA.User.clsUser(), RemoteDataAccessSQL = server.Object };
+            TormeVex.Invoicing.Invoice invoice = new TormeVex.Invoicing.Invoice { InvoiceID = Guid.NewGuid(), InvoiceNumber = "1001", InvoiceMethod = (int)FaxEmailMethods.Email };
+            string file = Path.GetTempFileName();
+            File.WriteAllText(file, invoice.GenerateXML());
+            InvoiceReportingLogic logic = new InvoiceReportingLogic(new ArrayList(), true, data.SchedulerConfiguration, null, app, invoice, data);
+            logic.AddDataSourcePath(file);
+
+            MessageBoxCloser.Answer(() => logic.FaxReportsWithoutCreatingData(new ArrayList { new TormeVex.ActiveReport { Name = "Invoice", RecordSetPattern = "/Invoice",
+                Definition = "<Report><Section Type=\"Detail\"><TextBox DataField=\"InvoiceNumber\" /></Section></Report>" } }), dialog =>
+            {
+                dialog.Controls.OfType<TextBox>().First().Text = "bills@example.com";
+                dialog.Controls.OfType<Button>().Single(b => b.Text == "Send").PerformClick();
+                return DialogResult.OK;
+            });
+            File.Delete(file);
+
+            Assert.Equal("bills@example.com", queued.Email);
+            Assert.Null(queued.FaxNumber);
+            Assert.Equal(invoice.InvoiceID, queued.ParentID);
         }
     }
 }

@@ -12,8 +12,9 @@ namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
     /// Faxes a report: runs it over its data file, and queues it as a PDF in the server's fax queue
-    /// (the fax server sends from there) with the number and header the user gives. Shown, it asks
-    /// for them; NoDisplayedFax and SendMultipleFaxes queue the next report with the last ones given.
+    /// (the fax server sends from there) with the number and header the user gives, as the e-mail
+    /// address where the method (FaxEmailMethods) is Email. Shown, it asks for them; NoDisplayedFax
+    /// and SendMultipleFaxes queue the next report with the last ones given.
     /// </summary>
     public class FormEditFax : Form
     {
@@ -23,7 +24,7 @@ namespace ZALDETIA.SchedulerNET
         private readonly FaxDataParentIDTypes m_eParentType;
         private readonly ActiveReportLayoutType m_eLayoutType;
         private readonly List<ScriptReference> m_oScriptReferences;
-        private readonly int m_iTimeout;
+        private readonly int m_iTimeout, m_iMethod;
         private readonly TextBox txtFaxNumber = new TextBox { Location = new Point(100, 12), Width = 220 };
         private readonly TextBox txtHeader = new TextBox { Location = new Point(100, 40), Width = 220 };
 
@@ -40,6 +41,7 @@ namespace ZALDETIA.SchedulerNET
             m_eLayoutType = LayoutType;
             m_oScriptReferences = ScriptReferences;
             m_iTimeout = Timeout;
+            m_iMethod = InvoiceMethod;
             Text = "Fax " + ReportName;
             if (Icon != null)
                 this.Icon = Icon;
@@ -93,9 +95,12 @@ namespace ZALDETIA.SchedulerNET
                     QueueDate = DateTime.Now,
                     SubmitterUserID = m_oAppObject.User.UserID,
                     FaxDataParentIDType = m_eParentType,
-                    FaxNumber = s_sLastFaxNumber,
                     Header = txtHeader.Text,
                 };
+                if (m_iMethod == (int)FaxEmailMethods.Email)
+                    fax.Email = s_sLastFaxNumber;
+                else
+                    fax.FaxNumber = s_sLastFaxNumber;
                 int parentIntID;
                 if (int.TryParse(m_sParentID, out parentIntID))
                     fax.ParentIntID = parentIntID;
