@@ -55,5 +55,33 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal(new[] { "= 'Smith, John'", "OR", "= 'Jones'" }, control.View.Fields[0].Filters);
             schedule.Dispose();
         }
+
+        [Fact]
+        public void TheShippingSchedulesFilterOnAShipDateKeepsTheOrdersOfThatDayWhateverTheirHour()
+        {
+            System.Data.DataTable rows = ScreenData.Table("WorkOrderNumber");
+            rows.Columns.Add("ShipDate", typeof(System.DateTime));
+            rows.Rows.Add("5001", new System.DateTime(2025, 1, 5, 14, 30, 0));
+            rows.Rows.Add("5002", new System.DateTime(2025, 1, 6, 8, 0, 0));
+            m_oData.Procedures["GetOrdersWithStatusFiltered"] = rows;
+            m_oData.Procedures["LoadSearchFilter"] = ScreenData.Table("Serialization");
+            Form schedule = (Form)m_oWindow.OpenScreen("Shipping/Shipping Schedule");
+            schedule.Hide();
+            Find<CheckBox>(schedule, "ckxSONumber").Checked = true;
+            Find<TextBox>(schedule, "txtSONumber1").Text = "5000";
+            MessageBoxCloser.Answer(() => typeof(Button).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(Find<Button>(schedule, "buttonSearch"), new object[] { System.EventArgs.Empty }), dialog => DialogResult.OK);
+            ShippingScheduleControl control = Find<ShippingScheduleControl>(schedule, "shippingScheduleControl1");
+
+            MessageBoxCloser.Answer(() => control.ApplyFilterFillData(false), dialog =>
+            {
+                DataGridView grid = (DataGridView)dialog.Controls.Find("grdFilters", true).Single();
+                grid.Rows.Cast<DataGridViewRow>().Single(r => (string)r.Cells[0].Value == "Ship Date").Cells[1].Value = "<= '01/05/2025'";
+                return DialogResult.OK;
+            });
+
+            ListViewItem[] listed = (ListViewItem[])typeof(ShippingScheduleControl).GetField("m_oListViewItemList", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(control);
+            Assert.Equal(new[] { "5001" }, listed.Select(i => ((ZALDETIA.View.WorkOrderViewTag)i.Tag).WorkOrderNumber));
+            schedule.Dispose();
+        }
     }
 }

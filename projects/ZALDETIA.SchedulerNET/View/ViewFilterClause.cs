@@ -7,7 +7,7 @@ namespace ZALDETIA.View
     /// <summary>
     /// Evaluates one filter clause of a view column against a row's value: an operator (=, &lt;&gt;,
     /// &lt;, &gt;, &lt;=, &gt;=, LIKE, NOT LIKE, IS NULL) and a literal, quoted or not ("= 'A'", "&gt;= 10",
-    /// "LIKE 'AB%'"). Values compare as the column's type.
+    /// "LIKE 'AB%'"). Values compare as the column's type, a date by its day.
     /// </summary>
     public static class ViewFilterClause
     {
@@ -23,6 +23,13 @@ namespace ZALDETIA.View
             if (literal.Length >= 2 && literal[0] == '\'' && literal[literal.Length - 1] == '\'')
                 literal = literal.Substring(1, literal.Length - 2).Replace("''", "'");
             value = value ?? string.Empty;
+            // a date column compares by its day, as 288's GenerateFilterClause converts it (style 101), where LIKE is the day's equality
+            DateTime day;
+            if (columnType == typeof(DateTime) && DateTime.TryParse(value, out day))
+            {
+                value = day.Date.ToString();
+                op = op == "LIKE" ? "=" : op == "NOT LIKE" ? "<>" : op;
+            }
 
             if (op == "LIKE" || op == "NOT LIKE")
             {
