@@ -105,9 +105,10 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 
         /// <summary>
         /// The BOM Generator's replace in one standard value BOM rule: when the rule's BOM value is the
-        /// text sought (or holds it, includePartialMatches), it becomes the replacement, as the lookup
-        /// tables' replace sets a matching value; the rule's description is made again, the rule saved
-        /// and the change logged. newDescription is that description; false when nothing matched.
+        /// text sought (or holds it, includePartialMatches), ignoring case as the search's SQL does, it
+        /// becomes the replacement, as the lookup tables' replace sets a matching value; the rule's
+        /// description is made again, the rule saved and the change logged. newDescription is that
+        /// description; false when nothing matched.
         /// </summary>
         public static bool DoReplaceForSingleBomValueRule(IEditorDataAccess dataAccess, PKChangeControl changeControl, int ruleID,
             out string newDescription, string findValue, string replaceValue, bool includePartialMatches)
@@ -116,7 +117,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             RuleDefinition rule = dataAccess.GetFullRule(ruleID, null);
             BOMRuleAction action = rule.ActionInformation as BOMRuleAction;
             if (action == null || action.StandardValue == null
-                || !(includePartialMatches ? action.StandardValue.Contains(findValue) : action.StandardValue == findValue))
+                || !(includePartialMatches ? action.StandardValue.IndexOf(findValue, System.StringComparison.OrdinalIgnoreCase) >= 0 : string.Equals(action.StandardValue, findValue, System.StringComparison.OrdinalIgnoreCase)))
             {
                 return false;
             }

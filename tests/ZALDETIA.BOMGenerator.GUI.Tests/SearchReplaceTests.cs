@@ -52,7 +52,17 @@ namespace ZALDETIA.BOMGenerator.GUI.Tests
                         result = (int)call.Args[0] == 50 ? new List<string> { "GL-9", "GL-3", "GL-4" } : new List<string> { "GL-9" };
                         break;
                     case "UpdateAttributeValuesForBOMLookupTable":
+                    case "RemoveLock":
                         result = true;
+                        break;
+                    case "AddLock":
+                        result = new LockResult { Succeeded = true };
+                        break;
+                    case "GetFullRule":
+                        result = new RuleDefinition { RuleID = (int)call.Args[0], RuleListID = 3, ActionInformation = new BOMRuleAction { StandardValue = "GL-7" } };
+                        break;
+                    case "GetRuleListDetails":
+                        result = new RuleListDetails();
                         break;
                 }
                 Calls.Add(call.MethodName + " " + string.Join(" ", call.Args));
@@ -103,6 +113,27 @@ namespace ZALDETIA.BOMGenerator.GUI.Tests
                 Assert.Equal(new[] { "UpdateAttributeValuesForBOMLookupTable 6 GL-1 GL-2 False" }, data.Calls.Where(c => c.StartsWith("Update")));
                 Assert.Equal(Color.Yellow, tables.Rows[1].DefaultCellStyle.BackColor);
                 Assert.NotEqual(Color.Yellow, tables.Rows[0].DefaultCellStyle.BackColor);
+            }
+        }
+
+        [Fact]
+        public void ReplaceChangesTheRuleTheSearchFoundWhateverTheCaseTyped()
+        {
+            var data = new BOMDataAccess();
+            using (frmSearchReplace form = Open(data))
+            {
+                Field<TextBox>(form, "txtFind").Text = "gl-7";
+                Field<CheckBox>(form, "chkSearch").Checked = true;
+                Field<TextBox>(form, "txtReplace").Text = "GL-8";
+                Field<Button>(form, "btnFind").PerformClick();
+
+                Field<TabControl>(form, "tabSearchReplace").SelectedTab = Field<TabPage>(form, "tpRules");
+                DataGridView rules = Field<DataGridView>(form, "dgRules");
+                rules.ClearSelection();
+                rules.Rows.Cast<DataGridViewRow>().Single(r => (int)r.Cells[0].Value == 2).Cells[1].Selected = true;
+                Field<Button>(form, "btnReplace").PerformClick();
+
+                Assert.Single(data.Calls.Where(c => c.StartsWith("SaveRule ")));
             }
         }
 
