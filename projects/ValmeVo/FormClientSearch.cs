@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Drawing;
+using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using TormeVex.NameValue;
 using WeltaRia.ProgrammingPoints;
@@ -10,7 +11,8 @@ namespace ValmeVo
 {
     /// <summary>
     /// Picks a client of the user's (a manufacturer's are all clients) from the local database:
-    /// the list narrows to the names that contain the text typed; OK (enabled while a client is
+    /// the list narrows to the names that contain the text typed (a * stands for any text, as in
+    /// the other client searches); OK (enabled while a client is
     /// selected) hands the selected clients on in ClientIDs.
     /// </summary>
     public class FormClientSearch : Form
@@ -67,7 +69,7 @@ namespace ValmeVo
             lstClients.Items.Clear();
             foreach (NameGUID client in m_oClients)
             {
-                if (client.Name.IndexOf(txtSearch.Text, StringComparison.OrdinalIgnoreCase) >= 0)
+                if (Regex.IsMatch(client.Name, Regex.Escape(txtSearch.Text).Replace(@"\*", ".*"), RegexOptions.IgnoreCase))
                     lstClients.Items.Add(client);
             }
             lstClients.EndUpdate();

@@ -2,6 +2,7 @@ using System;
 using System.Data.Common;
 using System.Data.SQLite;
 using System.IO;
+using System.Linq;
 using TormeVex.Brands;
 using Xunit;
 using ZALDETIA.ApplicationObject;
@@ -49,6 +50,26 @@ namespace ValmeVo.Tests
 
                 appObject.User = new clsUser { UserID = Guid.NewGuid() };
                 Assert.Equal(Guid.Empty, BidSheetGenerator.GetClient(appObject, null));
+
+                // A manufacturer picks the client in the search, where * stands for any text, as in the other client searches.
+                using (var icon = File.Create(folder + "app.ico"))
+                    System.Drawing.SystemIcons.Application.Save(icon);
+                File.WriteAllText(folder + ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration.IPConfigFileName, "<config><settings ApplicationIcon=\"" + folder + "app.ico\" /></config>");
+                appObject.AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration(folder);
+                appObject.User = new clsUser { UserID = user, Manufacturer = true };
+                Guid picked = Guid.Empty;
+                int listed = 0;
+                MessageBoxCloser.Answer(() => picked = BidSheetGenerator.GetClient(appObject, null), dialog =>
+                {
+                    dialog.Controls.OfType<System.Windows.Forms.TextBox>().Single().Text = "o*er";
+                    System.Windows.Forms.ListBox list = dialog.Controls.OfType<System.Windows.Forms.ListBox>().Single();
+                    listed = list.Items.Count;
+                    if (listed > 0)
+                        list.SelectedIndex = 0;
+                    return System.Windows.Forms.DialogResult.OK;
+                });
+                Assert.Equal(1, listed);
+                Assert.Equal(other, picked);
             }
             finally
             {
