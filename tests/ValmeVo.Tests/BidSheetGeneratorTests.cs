@@ -11,11 +11,11 @@ using ZALDETIA.User;
 
 namespace ValmeVo.Tests
 {
-    /// <summary>The bid sheet's client: a user with one client gets it without the search, one with none gets no bid sheet.</summary>
+    /// <summary>The bid sheet's client: a user with one client gets it without the search, one with none gets no bid sheet, a manufacturer picks it in the search.</summary>
     public class BidSheetGeneratorTests
     {
         [Fact]
-        public void GetClient_TakesTheOnlyClientOfAUserWhoIsNoManufacturer()
+        public void GetClient_TakesTheOnlyClientOfAUserWhoIsNoManufacturerAndTheClientAManufacturerPicks()
         {
             string folder = Path.Combine(Path.GetTempPath(), "valmevo" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(folder);
