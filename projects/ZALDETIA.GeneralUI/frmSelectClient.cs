@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using TormeVex;
 using TormeVex.NameValue;
@@ -10,8 +11,9 @@ namespace ZALDETIA.GeneralUI
 {
     /// <summary>
     /// The client search (163's favorites window, 272's test harness): clients whose name holds the
-    /// text typed, from the server's database, or, once Initialized for a user who is not the
-    /// manufacturer, from that user's clients through the quote service. OK keeps the chosen one.
+    /// text typed (a * stands for any text), from the server's database, or, once Initialized for a
+    /// user who is not the manufacturer, from that user's clients through the quote service. OK keeps
+    /// the chosen one.
     /// </summary>
     public class frmSelectClient : Form
     {
@@ -64,7 +66,7 @@ namespace ZALDETIA.GeneralUI
                 m_oRemoteDataAccess.GetClientsForUser(m_gUserID, false, false, ref userClients);
                 clients = new ClientSearchInformationList();
                 foreach (NameGUID client in userClients)
-                    if ((client.Name ?? string.Empty).IndexOf(txtSearch.Text, StringComparison.OrdinalIgnoreCase) >= 0)
+                    if (Regex.IsMatch(client.Name ?? string.Empty, Regex.Escape(txtSearch.Text).Replace(@"\*", ".*"), RegexOptions.IgnoreCase))
                         clients.Add(new ClientSearchInformation { ClientID = client.ID, ClientName = client.Name });
             }
             lstClients.DataSource = clients;
