@@ -1,8 +1,9 @@
 // Stand-in for SQL Server Compact's SqlCeCommand (not served by any registry): the command runs on
 // its connection's local database file through a SQLite command, with its parameters' current names
-// and values bound at each execution.
+// and values bound at each execution; SQL Server Compact's row limit (SELECT TOP (n) ...) runs as SQLite's LIMIT n.
 using System.Data.Common;
 using System.Data.SQLite;
+using System.Text.RegularExpressions;
 
 namespace System.Data.SqlServerCe
 {
@@ -10,7 +11,9 @@ namespace System.Data.SqlServerCe
     {
         private readonly SQLiteCommand inner = new SQLiteCommand();
         private readonly SqlCeParameterCollection parameters = new SqlCeParameterCollection();
+        private static readonly Regex top = new Regex(@"^\s*SELECT\s+TOP\s*\(?\s*(\d+)\s*\)?\s+(.*?)\s*;?\s*$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
         private SqlCeConnection connection;
+        private string commandText;
 
         public SqlCeCommand()
         {
@@ -24,8 +27,8 @@ namespace System.Data.SqlServerCe
 
         public override string CommandText
         {
-            get { return inner.CommandText; }
-            set { inner.CommandText = value; }
+            get { return commandText; }
+            set { commandText = value; }
         }
 
         public override int CommandTimeout
@@ -87,6 +90,7 @@ namespace System.Data.SqlServerCe
         private SQLiteCommand Bound()
         {
             inner.Connection = connection?.Inner;
+            inner.CommandText = commandText == null ? null : top.Replace(commandText, "SELECT $2 LIMIT $1");
             inner.Parameters.Clear();
             foreach (SqlCeParameter parameter in parameters)
             {
