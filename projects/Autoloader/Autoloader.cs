@@ -289,7 +289,7 @@ namespace ZALDETIA.Autoloader
             {
                 string manifest = string.Empty, patch, unzipped, manual, manualPatch;
                 oAutoloaderLib.GetZippedPKManifest(ref manifest, configuratorVersion, pkVersion, brand.BrandName, out patch, out unzipped,
-                    BraberenBasePath + "\\" + ConfiguratorPath + "\\pk" + pkVersion, out manual, out manualPatch);
+                    BraberenBasePath + "\\" + ConfiguratorPath, out manual, out manualPatch);
                 brand.PkFiles = ReadPKManifest(manifest, pkVersion);
                 brand.PkPatchFiles = ReadPKManifest(patch, pkVersion);
                 brand.PkUnzippedFiles = ReadPKManifest(unzipped, pkVersion);
@@ -373,8 +373,8 @@ namespace ZALDETIA.Autoloader
                 ProcessBrandManifests(ConfiguratorID, ConfiguratorVersion, PKVersion, pkFiles, brands);
                 SaveSecondaryManifest("PKManifest.xml", pkFiles);
                 // 005 makes each PK file's Temp folder and sets it hidden, which Mono refuses on a folder it has
-                // just made (its DirectoryInfo keeps the state read before Create): the folders are made first.
-                foreach (FileStruct file in pkFiles)
+                // just made (its DirectoryInfo keeps the state read before Create): the folders are made first, for the brands' manual files too.
+                foreach (FileStruct file in pkFiles.Concat(brands.SelectMany(b => b.PkManualFiles.Concat(b.PkManualPatchFiles))))
                     Directory.CreateDirectory(Path.GetDirectoryName(TempDirectory + file.FileName));
                 // The progress counts the PK's files, one step each, as 005's downloads set it up for theirs.
                 InitializeProgressBar(pkFiles.Count, 1, false, threadHelper);

@@ -256,6 +256,32 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         [Fact]
+        public void Run_WithABrandsManualPKInTheDataCache_UnzipsTheManualFilesForThatBrand()
+        {
+            // The data cache holds manual files for Acme under the configurator's folder, as 008 reads them:
+            // <configurator>\pk12.manual\Acme with its manifest; they take the place of the server's Acme files.
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "same");
+            ServeConfigurator();
+            File.WriteAllText(Path.Combine(m_sData, "Brands.xml"), "<Brands><Brand ID=\"3\" BackendName=\"Acme\" /></Brands>");
+            string pk = Path.Combine(m_sData, "Braberen", "Configurators", "DR", "pk12");
+            WriteZip(Path.Combine(pk, "pk12.zip"), "ParadigmPlus.db3", "main");
+            WriteZip(Path.Combine(pk, "Acme", "Acme12.zip"), "ParadigmPlus.db3", "acme");
+            // The cache looks for a folder by its lower-cased path (Windows ignores case): each named folder links to it here.
+            string manual = Path.Combine(m_sRoot, "cache", "braberen", "configurators", "dr", "pk12.manual", "acme");
+            foreach (string folder in new[] { "cache/Braberen", "cache/braberen/Configurators", "cache/braberen/configurators/DR", "cache/braberen/configurators/dr/pk12.manual/Acme" })
+            {
+                Directory.CreateDirectory(Path.Combine(m_sRoot, folder.ToLower()));
+                System.Diagnostics.Process.Start("ln", "-s " + Path.GetFileName(folder).ToLower() + " " + Path.Combine(m_sRoot, folder)).WaitForExit();
+            }
+            WriteZip(Path.Combine(manual, "Acme12.zip"), "ParadigmPlus.db3", "manual");
+            File.WriteAllText(Path.Combine(manual, "File.ver"), "v2:12");
+            File.WriteAllText(Path.Combine(manual, "Acmemanifest12.manual.xml"), "<ZALDETIAManifest><file name=\"\\Configurators\\DR\\pk12.manual\\Acme\\Acme12.zip\" filesize=\""
+                + new FileInfo(Path.Combine(manual, "Acme12.zip")).Length + "\" /></ZALDETIAManifest>");
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "same", false, 1, new string[0], "3"));
+            Assert.Equal("manual", File.ReadAllText(Path.Combine(m_sRoot, "Configurators", "DR", "pk12", "Acme", "ParadigmPlus.db3")));
+        }
+
+        [Fact]
         public void Run_WithItsFilesCurrent_ChecksTheCacheForTheNewPK_AndDownloadsIt()
         {
             // No file to download: the PK alone is new, so the run asks the server for the PK's related
