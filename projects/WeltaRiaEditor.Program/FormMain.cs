@@ -479,8 +479,9 @@ namespace WeltaRiaEditor
         private void miRunBomGen_Click(object sender, EventArgs e) { RunTool("BOM Generator.exe"); }
         /// <summary>
         /// Run Create Local: 107's publish copies the selected brand's SQL Server database (the main
-        /// one for the default brand) into the local database in the user's files, a brand's into
-        /// its own folder as 036 does, on a worker thread whose progress 020's progress box shows;
+        /// one for the default brand) into the local database of the editor's test PK in the user's
+        /// files (Configurators\PP\PP1\pk-1, where 036 and the harness read it), a brand's into
+        /// its own folder there as 036 does, on a worker thread whose progress 020's progress box shows;
         /// Retry begins again at the table that failed.
         /// </summary>
         private void miRunCreateLocal_Click(object sender, EventArgs e)
@@ -488,7 +489,7 @@ namespace WeltaRiaEditor
             try
             {
                 Brand brand = cboBrandFilter.SelectedIndex > 0 ? (Brand)cboBrandFilter.SelectedItem : null;
-                string destDir = brand == null ? AppObject.UserFilesPath : Path.Combine(AppObject.UserFilesPath, brand.BackendName);
+                string destDir = Path.Combine(AppObject.UserFilesPath, "Configurators\\PP\\PP1\\pk-1", brand == null ? string.Empty : brand.BackendName);
                 Directory.CreateDirectory(destDir);
                 DataProviderType providerType = AppObject.DataAccess.IsSqlLiteEnabled() ? DataProviderType.SQLite : DataProviderType.OleDb;
                 PublishNewVersion publish = new PublishNewVersion(brand == null ? m_oConfig.ParadigmPlusConnectionString : brand.SqlConnectionString,

@@ -334,6 +334,10 @@ namespace WeltaRiaEditor.Program.Tests
             EditorAppObject editor = EditorMemory.Editor(dataAccess);
             typeof(EditorAppObject).GetField("<UserFilesPath>k__BackingField", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(editor, m_sApp);
             FormMain form = OpenInMemory(editor);
+            // The local database goes to the editor's test PK folder, where 036 and the harness read it.
+            string pk = Path.Combine(m_sApp, "Configurators", "PP", "PP1", "pk-1");
+            if (Directory.Exists(pk))
+                Directory.Delete(pk, true);
             var log = new List<string>();
             MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == "miRunCreateLocal").PerformClick(), box =>
             {
@@ -348,7 +352,8 @@ namespace WeltaRiaEditor.Program.Tests
                 return DialogResult.Cancel;
             });
             Assert.Equal(new[] { "Begin creating local database", "", NoCatalog }, log);
-            Assert.False(File.Exists(Path.Combine(m_sApp, "ParadigmPlus.db3")));
+            Assert.True(Directory.Exists(pk));
+            Assert.False(File.Exists(Path.Combine(pk, "ParadigmPlus.db3")));
             EditorField.SetValue(form, null);
             form.Close();
         }
