@@ -50,12 +50,12 @@ namespace ZALDETIA.ActiveReports
             m_oDocument.Print(ShowPrintDialog && !bTabletMode, ShowPreview);
         }
 
-        /// <summary>As above; a print still spooling after TimeoutSeconds (when above 0) is abandoned with a TimeoutException.</summary>
-        public void PrintDocument(bool ShowPrintDialog, bool ShowPreview, bool bTabletMode, int TimeoutSeconds)
+        /// <summary>As above; a print still spooling after TimeoutMilliseconds (when above 0: the scheduler's PrintReportTimeout, 30000 by default) is abandoned with a TimeoutException.</summary>
+        public void PrintDocument(bool ShowPrintDialog, bool ShowPreview, bool bTabletMode, int TimeoutMilliseconds)
         {
             System.Threading.Tasks.Task print = System.Threading.Tasks.Task.Run(() => PrintDocument(ShowPrintDialog, ShowPreview, bTabletMode));
-            if (TimeoutSeconds > 0 && !print.Wait(TimeoutSeconds * 1000))
-                throw new System.TimeoutException(string.Format("The report did not print within {0} seconds.", TimeoutSeconds));
+            if (TimeoutMilliseconds > 0 && !print.Wait(TimeoutMilliseconds))
+                throw new System.TimeoutException(string.Format("The report did not print within {0} ms.", TimeoutMilliseconds));
             print.Wait();
         }
 

@@ -130,11 +130,12 @@ namespace ZALDETIA.ActiveReports
         }
 
         /// <summary>
-        /// Runs the report, for at most TimeoutSeconds when that is above 0. A run that times out is
+        /// Runs the report, for at most TimeoutMilliseconds when that is above 0 (the configurations'
+        /// ActiveReportsTimeout: the scheduler's is 30000 by default). A run that times out is
         /// cancelled, and one whose expression fails stops; ExpressionErrorMessage then tells why, unless
         /// InBackground (or the report was made to run in the background), where the failure is thrown.
         /// </summary>
-        public void RunReport(int? TimeoutSeconds, bool InBackground)
+        public void RunReport(int? TimeoutMilliseconds, bool InBackground)
         {
             ExpressionErrorMessage = null;
             Exception oFailure = null;
@@ -144,11 +145,11 @@ namespace ZALDETIA.ActiveReports
                 catch (Exception e) { oFailure = e; }
             }) { IsBackground = true };
             oRun.Start();
-            if (TimeoutSeconds > 0 && !oRun.Join(TimeoutSeconds.Value * 1000))
+            if (TimeoutMilliseconds > 0 && !oRun.Join(TimeoutMilliseconds.Value))
             {
                 m_oReport.Cancel();
                 oRun.Join();
-                oFailure = new TimeoutException(string.Format("The report did not finish within {0} seconds.", TimeoutSeconds));
+                oFailure = new TimeoutException(string.Format("The report did not finish within {0} ms.", TimeoutMilliseconds));
             }
             oRun.Join();
             if (oFailure is XPathException || oFailure is TimeoutException)

@@ -14,17 +14,17 @@ namespace ZALDETIA.Reporting
     {
         /// <summary>
         /// The report of XMLDefinition over the data file at Path, with its subreports from
-        /// AllActiveReports when LoadSubReports, run for at most TimeoutSeconds (see RunReport).
+        /// AllActiveReports when LoadSubReports, run for at most TimeoutMilliseconds (see RunReport).
         /// </summary>
         public static ActiveReportWrapper GenerateReport(string Path, bool LoadSubReports, string XMLDefinition, string RecordSetPattern, ActiveReportList AllActiveReports,
-            bool InBackground, ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences, int? TimeoutSeconds)
+            bool InBackground, ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences, int? TimeoutMilliseconds)
         {
             ActiveReportWrapper oReport = new ActiveReportWrapper(LayoutType, ScriptReferences, XMLDefinition, RecordSetPattern, Path);
             if (LoadSubReports && AllActiveReports != null)
             {
                 oReport.LoadSubReports(AllActiveReports);
             }
-            oReport.RunReport(TimeoutSeconds, InBackground);
+            oReport.RunReport(TimeoutMilliseconds, InBackground);
             return oReport;
         }
 
@@ -33,9 +33,9 @@ namespace ZALDETIA.Reporting
         /// and writes its pages to ExportFileName in the export type.
         /// </summary>
         public static void RunAndExportReport(ReportExportTypes ExportType, string Path, bool LoadSubReports, string XMLDefinition, string RecordSetPattern, ActiveReportList AllActiveReports,
-            string ExportFileName, ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences, int? TimeoutSeconds)
+            string ExportFileName, ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences, int? TimeoutMilliseconds)
         {
-            ActiveReportWrapper oReport = GenerateReport(Path, LoadSubReports, XMLDefinition, RecordSetPattern, AllActiveReports, true, LayoutType, ScriptReferences, TimeoutSeconds);
+            ActiveReportWrapper oReport = GenerateReport(Path, LoadSubReports, XMLDefinition, RecordSetPattern, AllActiveReports, true, LayoutType, ScriptReferences, TimeoutMilliseconds);
             try
             {
                 if (ExportType == ReportExportTypes.PDF)

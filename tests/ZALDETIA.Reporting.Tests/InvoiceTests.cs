@@ -46,6 +46,27 @@ namespace ZALDETIA.Reporting.Tests
         }
 
         [Fact]
+        public void DisplayReport_RunLongerThanTheActiveReportsTimeoutInMilliseconds_ShowsTheTimeout()
+        {
+            // The data comes through a pipe whose writer is 1.5 s late: a 300 (ms) timeout ends the run.
+            string sPipe = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
+            System.Diagnostics.Process.Start("mkfifo", sPipe).WaitForExit();
+            Thread writer = new Thread(() => { Thread.Sleep(1500); File.WriteAllText(sPipe, Fixture.Data); }) { IsBackground = true };
+            writer.Start();
+            using (Invoice invoice = new Invoice())
+            {
+                invoice.Initialize(Fixture.AppObject("ActiveReportsTimeout=\"300\""), Fixture.Quote(), new Points());
+                bool bShown = true;
+                List<string> dialogs = Fixture.ClosingDialogs(() => bShown = invoice.DisplayReport(sPipe, "Late", "<Report><Section><TextBox DataField=\"/Quote/Number\" /></Section></Report>",
+                    "", new ActiveReportList(), ActiveReportLayoutType.ActiveReportsTwo, new List<ScriptReference>()));
+                Assert.True(writer.Join(10000));
+                Assert.False(bShown);
+                Assert.Contains("300 ms", Assert.Single(dialogs));
+            }
+            File.Delete(sPipe);
+        }
+
+        [Fact]
         public void Initialize_ShowsTheExportsTheConfigurationAllows_AndEmailForTheQueue()
         {
             using (Invoice invoice = new Invoice())
