@@ -291,5 +291,29 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Single(searches);
             }
         }
+
+        [Fact]
+        public void FaxingAnInvoiceReportThatOutrunsTheActiveReportsTimeout_SaysSoAndQueuesNoFax()
+        {
+            // The data comes through a pipe whose writer is 1.5 s late, past the 300 ms configured;
+            // no fax server is given, so a fax queued anyway would throw.
+            RecordingDataAccess data = RecordingDataAccess.Configured("ActiveReportsTimeout=\"300\"");
+            string pipe = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString());
+            System.Diagnostics.Process.Start("mkfifo", pipe).WaitForExit();
+            System.Threading.Thread writer = new System.Threading.Thread(() => { System.Threading.Thread.Sleep(1500); System.IO.File.WriteAllText(pipe, "<Invoice>1001</Invoice>"); }) { IsBackground = true };
+            writer.Start();
+            InvoiceReportingLogic logic = new InvoiceReportingLogic(new System.Collections.ArrayList(), false, data.SchedulerConfiguration, null,
+                new ZALDETIA.ApplicationObject.clsApplicationObject { User = new ZALDETIA.User.clsUser() }, null, data);
+            logic.AddDataSourcePath(pipe);
+            logic.UpdateInvoiceInfo(Guid.NewGuid(), "1001", (int)FaxEmailMethods.Fax);
+            SchedulerActiveReport report = new SchedulerActiveReport { Name = "Invoice" };
+            report.SetDefinition("<Report><Section><TextBox DataField=\"/Invoice\" /></Section></Report>", ActiveReportLayoutType.ActiveReportsTwo, null);
+
+            List<string> said = MessageBoxCloser.Answer(() => logic.FaxReportsWithoutCreatingData(new System.Collections.ArrayList { report }), dialog => DialogResult.OK);
+
+            Assert.True(writer.Join(10000));
+            Assert.Contains("300 ms", Assert.Single(said));
+            System.IO.File.Delete(pipe);
+        }
     }
 }

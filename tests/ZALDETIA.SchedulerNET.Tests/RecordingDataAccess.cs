@@ -43,6 +43,8 @@ namespace ZALDETIA.SchedulerNET.Tests
 
         public override bool IsItemMTO(Guid LineItemID) { return false; }
 
+        public override System.Collections.ArrayList GetAllActiveReportsForReportTypeAndAllSubreports(SchedulerActiveReportTypes Type) { return new System.Collections.ArrayList(); }
+
         public override bool IsWorkOrderSplit(Guid LineItemID) { return SplitLineItems.Contains(LineItemID); }
 
         public override bool IsWorkOrderSplitExist(Guid LineItemID) { return StoredSplits.ContainsKey(LineItemID); }

@@ -52,8 +52,8 @@ namespace ZALDETIA.SchedulerNET
             send.Click += (s, e) =>
             {
                 s_sLastFaxNumber = txtFaxNumber.Text.Trim();
-                QueueFax();
-                DialogResult = DialogResult.OK;
+                if (QueueFax())
+                    DialogResult = DialogResult.OK;
             };
             Controls.AddRange(new Control[] { new Label { Text = "Fax number:", Location = new Point(12, 15), AutoSize = true }, txtFaxNumber,
                 new Label { Text = "Header:", Location = new Point(12, 43), AutoSize = true }, txtHeader, send, cancel });
@@ -73,7 +73,8 @@ namespace ZALDETIA.SchedulerNET
             QueueFax();
         }
 
-        private void QueueFax()
+        /// <summary>Queues the report run over its data file; false (with why shown, as the report viewer shows it) when the run timed out or failed.</summary>
+        private bool QueueFax()
         {
             string pdf = Path.GetTempFileName();
             try
@@ -81,6 +82,11 @@ namespace ZALDETIA.SchedulerNET
                 using (ActiveReportWrapper report = new ActiveReportWrapper(m_eLayoutType, m_oScriptReferences, m_sDefinition, m_sRecordSetPattern, m_sDataSourcePath))
                 {
                     report.RunReport(m_iTimeout, false);
+                    if (!string.IsNullOrEmpty(report.ExpressionErrorMessage))
+                    {
+                        ZALDETIA.Reporting.ReportHelper.DisplayTimeoutMessageBox(report.ExpressionErrorMessage);
+                        return false;
+                    }
                     report.GetDocument().ExportPDFToFile(pdf);
                 }
                 FaxQueueData fax = new FaxQueueData
@@ -102,6 +108,7 @@ namespace ZALDETIA.SchedulerNET
                 else
                     fax.ParentID = new Guid(m_sParentID);
                 m_oAppObject.RemoteDataAccessSQL.SaveFaxQueueData(fax);
+                return true;
             }
             finally
             {
