@@ -6,8 +6,7 @@ namespace WeltaRia
         /// <summary>For the standard PK version the data access reports (271's script generator, 036): the version-gated choices stay off.</summary>
         public ScriptGenerationParameters(string standardPKVersion)
         {
-            System.Version version;
-            StandardPKVersion = System.Version.TryParse(standardPKVersion, out version) ? version : null;
+            StandardPKVersion = string.IsNullOrEmpty(standardPKVersion) ? null : ZALDETIA.Versioning.ApplicationVersioning.CreateVersionFromText(standardPKVersion);
         }
 
         public bool ValidVersionForEDMLScriptReduction { get; set; }

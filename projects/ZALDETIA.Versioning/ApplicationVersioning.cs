@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 
 namespace ZALDETIA.Versioning
 {
@@ -64,12 +65,13 @@ namespace ZALDETIA.Versioning
 		}
 
 		/// <summary>
-		/// "3.5.1015.4" gives that version; text that is no version gives 0.0.0.0.
+		/// "3.5.1015.4" gives that version; of a longer one ("1035.2.1.114.5", as 271's drawing
+		/// generator names its ranges) the first four parts; text that is no version gives 0.0.0.0.
 		/// </summary>
 		public static Version CreateVersionFromText(string text)
 		{
 			Version version;
-			return Version.TryParse(text, out version) ? version : new Version(0, 0, 0, 0);
+			return Version.TryParse(string.Join(".", (text ?? string.Empty).Split('.').Take(4)), out version) ? version : new Version(0, 0, 0, 0);
 		}
 	}
 }

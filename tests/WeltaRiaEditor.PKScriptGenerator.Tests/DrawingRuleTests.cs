@@ -40,5 +40,16 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             drawing.GetParametricName(bronze, ref info);
             Assert.Null(info.ParametricName);
         }
+
+        [Fact]
+        public void TheDrawingEntryOfAStandardPKVersionOfFivePartsInTheVisualizationRangeTakesTheDetailDrawingID()
+        {
+            var data = new ScriptGeneratorTests.RulesInMemory { StandardPKVersion = "1037.2.1.114.5" };
+            var messages = new List<string>();
+            var generator = new ScriptGenerator(new GenerateScriptOptions { GenerateAllDrawing = true }, (WeltaRiaEditor.Data.IEditorDataAccess)data.GetTransparentProxy());
+            generator.StatusMessage += (caller, args) => messages.Add(args.Message);
+            Assert.True(generator.GenerateScript(null), string.Join(Environment.NewLine, messages));
+            Assert.Contains("ByVal DetailDrawingID As Integer", data.Scripts[150]);
+        }
     }
 }

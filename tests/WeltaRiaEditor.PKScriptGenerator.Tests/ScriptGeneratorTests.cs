@@ -33,6 +33,9 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
                     case "get_StandardPKVersion": result = StandardPKVersion; break;
                     case "UseDynamicNFRCRatings": args[0] = false; result = false; break;
                     case "GetTemplateSettings": result = new TemplateSettings(); break;
+                    case "GetFullRules" when ((System.Reflection.MethodInfo)call.MethodBase).ReturnType == typeof(List<RuleDefinitionList>):
+                        result = new List<RuleDefinitionList>();
+                        break;
                     case "GetFullRules":
                         RuleDefinitionList rules;
                         result = Rules.TryGetValue((SimpleRuleTypes)args[0], out rules) ? rules : new RuleDefinitionList();
