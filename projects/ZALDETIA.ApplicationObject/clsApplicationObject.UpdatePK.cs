@@ -40,11 +40,15 @@ namespace ZALDETIA.ApplicationObject
             }
         }
 
-        /// <summary>Whether the line's PK version is older than the latest one of its brand (of the configurator, when the brand has none).</summary>
+        /// <summary>
+        /// Whether the line's PK version is older than the latest one of its brand (of the configurator, when the brand has none);
+        /// a version the local store gives without its brands' versions reads them as 016's SetupBrandPKVersionsAndDLLList does.
+        /// </summary>
         public bool LinePKVersionIsNotLatest(Guid clientID, ConfiguratorStruct latestVersion, int brandID, Guid configuratorVersion, int productKnowledgeVersion)
         {
             int latestPK;
-            if (latestVersion.BrandPKVersionInformation == null || !latestVersion.BrandPKVersionInformation.TryGetValue(brandID, out latestPK))
+            System.Collections.Generic.Dictionary<int, int> brands = latestVersion.BrandPKVersionInformation ?? LocalDataAccess?.GetBrandPKVersions(latestVersion.ConfiguratorType, latestVersion.PKVersion);
+            if (brands == null || !brands.TryGetValue(brandID, out latestPK))
                 latestPK = latestVersion.PKVersion;
             return productKnowledgeVersion < latestPK;
         }

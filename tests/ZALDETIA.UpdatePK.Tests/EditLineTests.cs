@@ -41,6 +41,7 @@ namespace ZALDETIA.UpdatePK.Tests
                 {
                     command.CommandText = "CREATE TABLE IF NOT EXISTS Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
                         "CREATE TABLE IF NOT EXISTS Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
+                        "CREATE TABLE IF NOT EXISTS BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT);" +
                         $"INSERT INTO Configurators VALUES ('{configuratorID}', {(int)ConfiguratorTypes.WindowAndDoor}, 'PK', '', '');" +
                         $"INSERT INTO Versions VALUES ('{Guid.NewGuid()}', '{configuratorID}', 5, 0, '');";
                     command.ExecuteNonQuery();
@@ -64,6 +65,17 @@ namespace ZALDETIA.UpdatePK.Tests
                 Assert.Equal(1, questions(line => { }));
                 // A line on an older PK than the newest installed (5) is asked through its version, not its dates.
                 Assert.Equal(1, questions(line => { line.ProductKnowledgeVer = 4; line.UseablePermission = UseablePermissions.e_ProductGroupFilter; }));
+
+                // A line of a brand that PK 5 left at its PK 4 (BrandVersions) is on its brand's latest: nothing is asked.
+                File.WriteAllText(Path.Combine(folder, clsApplicationConfiguration.IPConfigFileName), "<config><settings ForceUpdatePKUponLIModification=\"true\" /></config>");
+                appObject.AppConfig = new clsApplicationConfiguration(folder);
+                using (DbConnection connection = localData.GetDBConnection())
+                using (DbCommand command = connection.CreateCommand())
+                {
+                    command.CommandText = $"INSERT INTO BrandVersions VALUES ({(int)ConfiguratorTypes.WindowAndDoor}, 5, 7, 4);";
+                    command.ExecuteNonQuery();
+                }
+                Assert.Equal(0, questions(line => { line.ProductKnowledgeVer = 4; line.BrandID = 7; }));
             }
             finally
             {
