@@ -31,6 +31,23 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
         }
 
         [Fact]
+        public void AssignIsOfferedOnlyOnceAFieldIsChosenInTheTree()
+        {
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.PriceModifier, GroupName = "Mulls", PriceModType = PriceModTypes.PerMull, ActionInformation = new PricingRuleAction() };
+            var form = new Forms.RuleDetailsForm(false, WeltaRiaEditor.Tests.EditorMemory.Editor());
+            form.Show();
+            form.SourceRuleDefinition = rule;
+            var tree = (TreeView)form.Controls.Find("tvAvailableFields", true).Single();
+            var assign = (Button)form.Controls.Find("btnAssign", true).Single();
+
+            // Assign adds the chosen field's condition: with none chosen it has nothing to add.
+            Assert.Null(tree.SelectedNode);
+            Assert.False(assign.Enabled);
+            tree.SelectedNode = tree.Nodes["WindowGroup"].Nodes["WindowGroupWidth"];
+            Assert.True(assign.Enabled);
+        }
+
+        [Fact]
         public void AStoredRuleWithOneConditionOpensWithThatConditionAloneAndSavesIt()
         {
             // As the data access loads it: product configuration and sub-unit type left unset.

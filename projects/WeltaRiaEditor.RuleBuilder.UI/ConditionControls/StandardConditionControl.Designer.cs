@@ -63,6 +63,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             this.btnAssign.Name = "btnAssign";
             this.btnAssign.Text = ">";
             this.btnAssign.Dock = DockStyle.Top;
+            // Enabled once a field the condition can take is chosen in the tree (OnCurrentAvailableFieldChanged).
+            this.btnAssign.Enabled = false;
             this.btnAssign.Click += new System.EventHandler(this.btnAssign_Click);
             this.btnUnassign.Name = "btnUnassign";
             this.btnUnassign.Text = "<";
