@@ -28,7 +28,13 @@ namespace WeltaRia.ClientApplication
             ContextMenuStrip.Items.Add(Strings.ResetLastUpdate, null, (sender, e) => MainForm.OnResetQuoteLastUpdate(SelectedQuoteID));
             ContextMenuStrip.Items.Add(Strings.CopyQuote, null, (sender, e) => MainForm.OnCopyQuote(SelectedQuoteID));
             ContextMenuStrip.Items.Add(Strings.CreateAlternate, null, (sender, e) => MainForm.OnCreateAlternateWithOptions(SelectedQuoteID, null));
-            ContextMenuStrip.Opening += (sender, e) => e.Cancel = SelectedNode == null;
+            ContextMenuStrip.Opening += (sender, e) =>
+            {
+                e.Cancel = SelectedNode == null;
+                // Rename Project acts on any node's project; the quote commands need a quote's node.
+                for (int i = 1; !e.Cancel && i < ContextMenuStrip.Items.Count; i++)
+                    ContextMenuStrip.Items[i].Enabled = SelectedQuoteID != Guid.Empty;
+            };
             BeforeLabelEdit += (sender, e) => e.CancelEdit = e.Node.Parent != null;
             AfterLabelEdit += ProjectControl_AfterLabelEdit;
             // A right click leaves the selection where it was: the node clicked is selected, so the menu acts on its quote.

@@ -128,6 +128,25 @@ namespace ParadigmPlus.Tests
         }
 
         [Fact]
+        public void TheProjectTreesMenuOnAProjectOffersRenameProjectAlone()
+        {
+            clsQuotation oQuote = SaveQuote(QuoteStatus.Open);
+            ProjectControl oTree = (ProjectControl)m_oForm.Controls["projectControl1"];
+            oTree.AddRecentQuotes(new System.Collections.ArrayList { oQuote.QuotationID });
+
+            // The quote commands (Delete, View XML, Reset Lock...) act on a quote: on a project's node they have none.
+            foreach (TreeNode oNode in new[] { oTree.Nodes["Lake house"], oTree.Nodes["Lake house"].Nodes[0] })
+            {
+                oTree.SelectedNode = oNode;
+                oTree.ContextMenuStrip.Show(oTree, System.Drawing.Point.Empty);
+                ToolStripItem[] oItems = oTree.ContextMenuStrip.Items.Cast<ToolStripItem>().ToArray();
+                Assert.True(oItems[0].Enabled);
+                Assert.All(oItems.Skip(1), i => Assert.Equal(oNode.Tag is Guid, i.Enabled));
+                oTree.ContextMenuStrip.Close();
+            }
+        }
+
+        [Fact]
         public void ASuggestionFromACustomRegionRunsTheProgrammingPointOnTheQuote()
         {
             clsQuotation oQuote = SaveQuote(QuoteStatus.Open);
