@@ -28,7 +28,9 @@ namespace ZALDETIA.Contacts
         public ZALDETIA.ApplicationObject.clsApplicationObject AppObject { get; set; }
         public ContactsControl.ControlLocation FENMEROLocation { get; set; }
 
-        public ControlStateEnum ShowName { set { ApplyState("Name", value); } }
+        public ControlStateEnum ShowName { set { ApplyState("Name", value); m_bNameShown = value != ControlStateEnum.NotVisible; } }
+        /// <summary>Whether the name is shown (its box's Visible also reads false while its tab is not on screen).</summary>
+        protected bool m_bNameShown = true;
         public ControlStateEnum ShowPhone { set { ApplyState("Phone", value); } }
         public ControlStateEnum ShowFax { set { ApplyState("Fax", value); } }
         public ControlStateEnum ShowCustomerInfo { set { ApplyState("CustomerInfo", value); } }

@@ -86,7 +86,7 @@ namespace ZALDETIA.Contacts
         /// <summary>A shipping name is required while the name is shown; the zip must pass validation.</summary>
         public bool DataIsOK()
         {
-            return (!m_oBoxes["Name"].Visible || m_oBoxes["Name"].Text.Trim().Length > 0) && PostalCodeIsOK();
+            return (!m_bNameShown || m_oBoxes["Name"].Text.Trim().Length > 0) && PostalCodeIsOK();
         }
 
         public bool ValidateSave(QuoteHeaderErrorList errorList)

@@ -137,6 +137,24 @@ namespace ZALDETIA.Contacts.Tests
         }
 
         [Fact]
+        public void AContactWithoutAShippingNameIsRefusedWhicheverTabIsOnScreen()
+        {
+            ContactsControl control = Control(App("", ""), ContactsControl.ControlLocation.PopupForm);
+            control.ContactsData = new ClientsStruct { ShipCity = "Springfield" };
+            using (Form host = new Form())
+            {
+                host.Controls.Add(control);
+                host.Show();
+                TabControl tabs = (TabControl)control.Controls.Find("tabControlContacts", true).Single();
+                foreach (TabPage page in tabs.TabPages)
+                {
+                    tabs.SelectedTab = page;
+                    Assert.False(control.ValidateSave(new QuoteHeaderErrorList()), page.Text);
+                }
+            }
+        }
+
+        [Fact]
         public void TheSoldToTabOrdersAndNamesItsPagesFromTheConfiguration()
         {
             ContactsControl control = Control(App("SoldToAddressesTabOrder=\"Billing, Shipping\" ShowJobInfoTab=\"False\" SystemNameShipping=\"Ship To\"", ""), ContactsControl.ControlLocation.SoldToTab);
