@@ -95,6 +95,8 @@ namespace WeltaRia
             if (row.IsQuickCode)
             {
                 ConfiguratorLineItemMasterParams parameters = new ConfiguratorLineItemMasterParams();
+                // The new line the configurator fills, as 016 and 272 hand it one (172 builds its group on it).
+                parameters.LineItemMaster = new clsLineItemMaster();
                 parameters.QuickCode = row.QuickCode;
                 string serialized = parameters.GetSerialization();
                 success = configurator.NewLineItemMasterFromQuickCode(ref serialized);
