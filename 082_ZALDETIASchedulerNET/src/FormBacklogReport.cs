@@ -1537,7 +1537,7 @@ namespace ZALDETIA.SchedulerNET
                 else
                 {
                     string executingAssemblyPath = typeof(FormBacklogReport).Assembly.Location;
-                    reportDataDefinitionFolder = executingAssemblyPath.Substring(0, executingAssemblyPath.LastIndexOf(@"\")) + "\\" + "BacklogReport.xml"; 
+                    reportDataDefinitionFolder = executingAssemblyPath.Substring(0, executingAssemblyPath.LastIndexOf(System.IO.Path.DirectorySeparatorChar)) + "\\" + "BacklogReport.xml"; 
                 }
 
 	            List<BacklogData> oBacklogDataCol = new List<BacklogData>();

@@ -16,5 +16,16 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Empty(Find<CheckedListBox>(report, "clbSchedules").Items);
             report.Dispose();
         }
+
+        [Fact]
+        public void TheBacklogReportsPrintWithNoScheduleCheckedAsksForOne()
+        {
+            Form report = null;
+            MessageBoxCloser.Answer(() => report = (Form)m_oWindow.OpenScreen("Reports/Backlog Report"), dialog => DialogResult.OK);
+
+            Assert.Equal(new[] { "At least one schedule needs to be checked." },
+                MessageBoxCloser.Answer(() => Find<Button>(report, "btnPrint").PerformClick(), dialog => DialogResult.OK));
+            report.Dispose();
+        }
     }
 }
