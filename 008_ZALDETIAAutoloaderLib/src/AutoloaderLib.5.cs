@@ -503,7 +503,7 @@ namespace ZALDETIA.AutoloaderLib
                 // This is the folder holding this assembly: "C:\App\AutoloaderLib.dll" gives
                 // "C:\App".
                 debugDir = typeof(AutoloaderLib).Assembly.Location;
-                debugDir = debugDir.Substring(0, debugDir.LastIndexOf("\\"));
+                debugDir = debugDir.Substring(0, debugDir.LastIndexOf(Path.DirectorySeparatorChar));
             }
 
             ApplicationList aplApplications = new ApplicationList();

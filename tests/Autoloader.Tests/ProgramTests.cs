@@ -65,11 +65,11 @@ namespace ZALDETIA.Autoloader.Tests
         /// Runs the Autoloader of the folder with the web services up: as BaseCamp's service starts
         /// it, else with the options given after the user and password (none as the Scheduler starts it).
         /// </summary>
-        private int[] Run(string password, string serverContent, bool zipped, int runs, string[] options = null, string brands = "")
+        private int[] Run(string password, string serverContent, bool zipped, int runs, string[] options = null, string brands = "", string settings = "")
         {
             int port = SoapService.FreePort();
             Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
-            WriteConfig(port, " GlobalCacheLocation=\"" + Path.Combine(m_sRoot, "cache") + "\" WebHostingServer=\"http://127.0.0.1:" + port + "\"");
+            WriteConfig(port, " GlobalCacheLocation=\"" + Path.Combine(m_sRoot, "cache") + "\" WebHostingServer=\"http://127.0.0.1:" + port + "\"" + settings);
             foreach (string file in new[] { "BlankBraberen.sdf", "DBSchemaUpdater.xml" })
                 File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, file), Path.Combine(m_sRoot, file), true);
             using (HttpListener listener = StartWebServices(port, serverContent, zipped, brands))
@@ -152,6 +152,17 @@ namespace ZALDETIA.Autoloader.Tests
             Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1));
             Assert.Equal("new content", File.ReadAllText(Path.Combine(m_sRoot, "Temp", "a.txt")));
             Assert.Contains("<File name=\"\\a.txt\" basepath=\"\\Braberen\" status=\"closed\"", File.ReadAllText(Path.Combine(m_sRoot, "AutoloaderManifest.xml")));
+        }
+
+        [Fact]
+        public void Run_WithManifestDebugFilesOn_WritesTheAutoloaderManifestBesideItsLibrary_AndDownloads()
+        {
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            string debugFile = Path.Combine(Path.GetDirectoryName(typeof(AutoloaderLib.AutoloaderLib).Assembly.Location), "DebugAutoloaderManifest.xml");
+            File.Delete(debugFile);
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1, settings: " WriteManifestDebugXmlFiles=\"true\""));
+            Assert.Contains("<File name=\"\\a.txt\"", File.ReadAllText(debugFile));
+            File.Delete(debugFile);
         }
 
         [Fact]
