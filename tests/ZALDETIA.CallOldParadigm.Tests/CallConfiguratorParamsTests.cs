@@ -26,6 +26,31 @@ namespace ZALDETIA.CallOldParadigm.Tests
             Assert.Equal(Guid.Empty, CallConfigurator.GetQuoteClientShippingID(quote));
         }
 
+        /// <summary>016 hands the configurator the promotions the quote's other lines use under their brand's PK vendor, the base pricing's under String.Empty.</summary>
+        [Fact]
+        public void TheConfiguratorCountsThePromotionsOfTheOtherLinesOfItsOwnPricing()
+        {
+            clsQuotation quote = new clsQuotation();
+            foreach (int brandID in new[] { 1, 2 })
+            {
+                clsLineItemMaster line = new clsLineItemMaster { BrandID = brandID };
+                line.LineItems.Add(new clsLineItem { AppliedPromotions = new AppliedPromotionList { new AppliedPromotion { PromotionID = 5 } } });
+                quote.LineItemMasters.Add(line);
+            }
+            TormeVex.Brands.CPBrandList brands = new TormeVex.Brands.CPBrandList { new TormeVex.Brands.CPBrand { BrandID = 1 }, new TormeVex.Brands.CPBrand { BrandID = 2, PKVendorBackendName = "ACME" } };
+            ClientInformationPassedToConfigurator clientInfo = new ClientInformationPassedToConfigurator();
+            WeltaRia.WindowAndDoorConfigurator configurator = new WeltaRia.WindowAndDoorConfigurator();
+
+            CallConfigurator.SetupConfiguratorClientInfo(ref clientInfo, Guid.Empty, Guid.Empty, false, null, null, null, null, quote,
+                quote.BuildTotalPromotionInformationForConfigurator(brands, Guid.Empty), DateTime.Today, null, null, configurator, false);
+
+            // The vendor brand's line prices with its vendor's promotions, not the base pricing's.
+            AppliedPromotionList applied = (AppliedPromotionList)typeof(WeltaRia.WindowAndDoorConfigurator)
+                .GetField("m_AppliedPromotions", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(configurator);
+            Assert.NotNull(applied);
+            Assert.Single(applied);
+        }
+
         [Fact]
         public void NewLineRequestReachesTheConfiguratorAndTakesItsLinesBack()
         {

@@ -67,17 +67,19 @@ namespace TormeVex.Quotation
         }
 
         /// <summary>
-        /// The promotions the other lines of the quote already use, by promotion ID, so that the
-        /// configurator counts them when it applies promotions to the line being configured.
+        /// The promotions the other lines of the quote already use, by the PK vendor backend name of
+        /// each line's brand (String.Empty: the base pricing), as 016 hands them to the configurator,
+        /// so that it counts them when it applies promotions to the line being configured.
         /// </summary>
         public Dictionary<string, AppliedPromotionList> BuildTotalPromotionInformationForConfigurator(CPBrandList availableBrands, Guid lineItemMasterID)
         {
             Dictionary<string, AppliedPromotionList> promotions = new Dictionary<string, AppliedPromotionList>();
             foreach (clsLineItemMaster master in LineItemMasters.Where(master => master.LineItemMasterID != lineItemMasterID))
             {
+                CPBrand brand = availableBrands?.Find(b => b.BrandID == master.BrandID);
+                string key = brand == null || string.IsNullOrEmpty(brand.PKVendorBackendName) ? string.Empty : brand.PKVendorBackendName;
                 foreach (AppliedPromotion promotion in master.GetAllAppliedPromotions())
                 {
-                    string key = promotion.PromotionID.ToString(CultureInfo.InvariantCulture);
                     if (!promotions.ContainsKey(key))
                         promotions[key] = new AppliedPromotionList();
                     promotions[key].Add(promotion);
