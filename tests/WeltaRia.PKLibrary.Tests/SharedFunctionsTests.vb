@@ -50,6 +50,21 @@ Public Class SharedFunctionsTests
     End Sub
 
     <Fact>
+    Public Sub CommonFrameGroupsJoinTheUnitsOfTwoWindowSetsMulledInTheGroup()
+        Dim group As New WindowGroup
+        Dim left As New Windowset With {.ParentWindowGroup = group}, right As New Windowset With {.ParentWindowGroup = group}
+        group.WindowSets.Add(left)
+        group.WindowSets.Add(right)
+        Dim a = Unit(left, 0, "Teutonic Series"), b = Unit(right, 36, "Teutonic Series")
+        group.mulls.Add(Joining(a, b, "Integral Mull"))
+
+        ' The group's mull between the two window sets joins their units into one frame, as a window set's own mull does.
+        Dim groups = CSSharedFunctions.GetCommonFrameGroups(a)
+        Assert.Equal(1, groups.Count)
+        Assert.Equal(New Object() {a, b}, groups(0).WIDs.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub ASlidingDoorsScrewPackageIsLookedUpByItsFrameAssembly()
         Using database As New LocalDatabase()
             Dim unit As New Window

@@ -106,8 +106,8 @@ Partial Public Class SharedLibrary
 
     ''' <summary>
     ''' The frame groups of a window group: units joined (directly or through others) by a mull of
-    ''' one of the given types, and of the given option when one is named, share a group; every
-    ''' other unit stands in a group of its own. Groups come in the order of their first unit.
+    ''' one of the given types (a window set's, or the group's between its window sets), and of the
+    ''' given option when one is named, share a group; every other unit stands in a group of its own. Groups come in the order of their first unit.
     ''' </summary>
     Public Shared Function GenerateFrameGroups(ByVal Params As GenerateFrameGroupsParam) As FrameGroupCollection
         Dim groups As New FrameGroupCollection
@@ -119,8 +119,8 @@ Partial Public Class SharedLibrary
             groupOf(oWindow) = fg
             groups.Add(fg)
         Next
-        For Each oWindowset As AWindowset In Params.WindowGroup.WindowSets
-            For Each oMull As Mull In oWindowset.mulls
+        For Each oMulls As MullList In Params.WindowGroup.WindowSets.Cast(Of AWindowset)().Select(Function(ws) ws.mulls).Concat({Params.WindowGroup.mulls})
+            For Each oMull As Mull In oMulls
                 If Params.MullTypes IsNot Nothing AndAlso Not Params.MullTypes.Contains(oMull.MullType) Then Continue For
                 If Not String.IsNullOrEmpty(Params.MullOptionType) AndAlso (oMull.SelectedMullOption Is Nothing OrElse oMull.SelectedMullOption.BackendName <> Params.MullOptionType) Then Continue For
                 Dim joined As New List(Of AWindow)
