@@ -222,6 +222,34 @@ namespace PKTestHarness.Tests
         }
 
         [Fact]
+        public void ALineFromATestCaseKeepsTheDrawingTheTestTookFromItsQuoteLine()
+        {
+            MakeClientFolder();
+            PKToolsConfig config;
+            clsApplicationObject appObject;
+            Assert.True(PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKTestHarness, null, "", "", "", "", "", out config, out appObject));
+            using (FormNewTestHarness form = new FormNewTestHarness(config, appObject, null, default(ZALDETIA.PKTesting.TestHarnessExecutionMode), null))
+            {
+                form.Show();
+                // 132 takes a quote line's drawing into its test as text, and 272 hands the test's drawing to the line it loads.
+                var drawing = new ZALDETIA.Controls.RenderControl.Primes.PrimeContainer();
+                drawing.AddPrime(new ZALDETIA.Controls.RenderControl.Primes.DrawLine(0, 0, 900.5f, 1500.25f));
+                var quoteLine = new TormeVex.Quotation.clsLineItemMaster { NumberForDisplay = 1 };
+                quoteLine.LineItems.Add(new TormeVex.Quotation.clsLineItem { ConfiguratorType = TormeVex.ConfiguratorTypes.Unit, ProductCode = "DH" });
+                quoteLine.SerializedDrawingPrimes = new ZALDETIA.Controls.RenderControl.PrimeConverter().ConvertPrimeToStream(new System.Collections.ArrayList { drawing });
+                TormeVex.PKTest test = ZALDETIA.PKTesting.CommonFunctions.CreatePKTestsFromLineItemMaster(
+                    new List<ZALDETIA.PKTesting.LineItemMasterWrapper> { new ZALDETIA.PKTesting.LineItemMasterWrapper(quoteLine, "Q1") }, 1, false, true, false)[0];
+                typeof(FormNewTestHarness).GetMethod("LoadLineFromPPX", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form,
+                    new object[] { "<windowgroup PKVersion=\"101\"><wsid Value=\"7\" /></windowgroup>", false, test, "From the test" });
+                var quote = (TormeVex.Quotation.clsQuotation)typeof(FormNewTestHarness).GetField("oQuote", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+                var line = (TormeVex.Quotation.clsLineItemMaster)quote.LineItemMasters[0];
+                var primes = new ZALDETIA.Controls.RenderControl.PrimeConverter().ConvertStreamToPrimes(line.SerializedDrawingPrimes);
+                var drawn = (ZALDETIA.Controls.RenderControl.Primes.DrawLine)((ZALDETIA.Controls.RenderControl.Primes.PrimeContainer)primes[0]).oPrimes[0];
+                Assert.Equal(new[] { 900.5f, 1500.25f }, new[] { drawn.X2, drawn.Y2 });
+            }
+        }
+
+        [Fact]
         public void ALineLoadedFromTheClipboardShowsItsUnitXml()
         {
             MakeClientFolder();

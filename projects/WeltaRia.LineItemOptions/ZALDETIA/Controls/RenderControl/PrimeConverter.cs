@@ -1,5 +1,6 @@
 // The renderer's prime converter (ZALDETIA.Controls.RenderControl), which the tree does not hold:
-// a drawing's prime containers in their binary serialized form (the primes' own) and back.
+// a drawing's prime containers in their binary serialized form (the primes' own) as Base64 text and back, since
+// 132 and 272 take a drawing's bytes as UTF-8 text (a PK test keeps its quote line's drawing so).
 using System.Collections;
 using System.IO;
 using System.Runtime.Serialization.Formatters.Binary;
@@ -14,15 +15,14 @@ namespace ZALDETIA.Controls.RenderControl
             if (primesStream == null || primesStream.Length == 0)
                 return null;
             primesStream.Position = 0;
-            return (ArrayList)new BinaryFormatter().Deserialize(primesStream);
+            return (ArrayList)new BinaryFormatter().Deserialize(new MemoryStream(System.Convert.FromBase64String(new StreamReader(primesStream).ReadToEnd())));
         }
 
         public MemoryStream ConvertPrimeToStream(ArrayList primes)
         {
             MemoryStream stream = new MemoryStream();
             new BinaryFormatter().Serialize(stream, primes);
-            stream.Position = 0;
-            return stream;
+            return new MemoryStream(System.Text.Encoding.ASCII.GetBytes(System.Convert.ToBase64String(stream.ToArray())));
         }
     }
 }
