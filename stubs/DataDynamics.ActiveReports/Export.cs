@@ -1,5 +1,5 @@
 // Stand-in for the report engine's exports (no package serves it; a plain stand-in of a renderer): the
-// run document's text lines written as PDF (standard Courier font), RTF, plain text or TIFF images.
+// run document's text lines written as PDF (standard Courier font, its Latin-1 text in the Windows ANSI encoding), RTF, plain text or TIFF images.
 using System.Collections.Generic;
 using System.Drawing;
 using System.Drawing.Imaging;
@@ -14,7 +14,7 @@ namespace DataDynamics.ActiveReports.Export.Pdf
     {
         public void Export(Document.Document document, string filePath)
         {
-            List<string> objects = new List<string> { "<< /Type /Catalog /Pages 2 0 R >>", null, "<< /Type /Font /Subtype /Type1 /BaseFont /Courier >>" };
+            List<string> objects = new List<string> { "<< /Type /Catalog /Pages 2 0 R >>", null, "<< /Type /Font /Subtype /Type1 /BaseFont /Courier /Encoding /WinAnsiEncoding >>" };
             List<string> kids = new List<string>();
             foreach (Page page in document.Pages)
             {
