@@ -44,10 +44,10 @@ namespace ZALDETIA.ActiveReports
             set { m_oDocument.PrinterSettings.PrinterName = value; }
         }
 
-        /// <summary>Prints every page; in tablet mode without the print dialog, which is hard to use by touch.</summary>
-        public void PrintDocument(bool ShowPrintDialog, bool ShowPreview, bool bTabletMode)
+        /// <summary>Prints every page; in tablet mode without the print dialog, which is hard to use by touch. False when the print dialog is cancelled.</summary>
+        public bool PrintDocument(bool ShowPrintDialog, bool ShowPreview, bool bTabletMode)
         {
-            m_oDocument.Print(ShowPrintDialog && !bTabletMode, ShowPreview);
+            return m_oDocument.Print(ShowPrintDialog && !bTabletMode, ShowPreview);
         }
 
         /// <summary>As above; a print still spooling after TimeoutSeconds (when above 0) is abandoned with a TimeoutException.</summary>

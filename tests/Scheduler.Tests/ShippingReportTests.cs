@@ -92,6 +92,37 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void APackingSlipWhosePrintIsCancelledInTheViewerIsNotMarkedPrinted()
+        {
+            Guid groupID = new Guid("0b7d5e21-6c4a-4f0e-8d13-5a9e2c7b4f60");
+            m_oData.GroupOrders.Rows.Add("5002 1of1", groupID.ToString(), "Harbor Homes", 1, "<header />");
+            m_oData.ScheduleReports.Add(new SchedulerActiveReport { Name = "Packing Slip", ReportType = SchedulerActiveReportTypes.PackingSlip,
+                Definition = "<Report><Section Type=\"Detail\"><TextBox DataField=\"WorkOrderNumber\" /></Section></Report>", RecordSetPattern = "/PackingSlips/PackingSlip/Customers/Customer/WorkOrders/WorkOrder" });
+            Form selection = null;
+            MessageBoxCloser.Answer(() => selection = (Form)m_oWindow.OpenScreen("Shipping/Shipping Reports"), dialog =>
+            {
+                CheckedListBox shipments = Find<CheckedListBox>(dialog, "clbShipments");
+                ((Shipment)shipments.Items[0]).WorkOrderGroups.Add(new WorkOrderGroup { ID = groupID, WorkOrderGroupNumber = "5002", Quantity = 1, QuantityLoaded = 1 });
+                shipments.SetItemChecked(0, true);
+                return DialogResult.OK;
+            });
+            TabControl tabs = Find<TabControl>(selection, "tcReports");
+            tabs.SelectedIndex = 1;
+            Find<ListView>(Find<ShippingReportTypeSelector>(selection, "packingSlipReportSelector"), "lstShipping").Items[0].Checked = true;
+            string asked = null;
+            MessageBoxCloser.Answer(() => Find<Button>(selection, "btnViewReport").PerformClick(), dialog =>
+            {
+                if (dialog is ReportViewer)
+                    asked = MessageBoxCloser.Run(() => dialog.Controls.OfType<Button>().First(b => b.Text == "Print").PerformClick());
+                return DialogResult.OK;
+            });
+            selection.Dispose();
+
+            Assert.Equal("Print", asked);
+            Assert.Equal(new[] { "orders of groups " + groupID }, m_oData.Writes);
+        }
+
+        [Fact]
         public void TheShippingReportsRefuseToViewWhenNoReportIsChecked()
         {
             Form selection = null;

@@ -11,7 +11,7 @@ namespace ZALDETIA.SchedulerNET
     /// <summary>
     /// The scheduler's report preview: runs a report over its data file (sub-reports from the data
     /// access when there is one, else from the reports handed in) and shows it, with a Print button
-    /// that prints it and records that print was chosen.
+    /// (and the viewer's own print tool) that prints it and records that it was printed.
     /// </summary>
     public class ReportViewer : Form
     {
@@ -49,6 +49,7 @@ namespace ZALDETIA.SchedulerNET
                     m_oReport.LoadSubReports(Path, true, subReports);
                 m_oReport.RunReport(false);
                 m_oViewer = new ActiveReportViewer(LayoutType);
+                m_oViewer.ToolClickHandler = (ToolID, ToolCaption) => PrintClicked = true;
                 m_oViewer.SetDocument(m_oReport);
                 m_oViewer.ViewerControl.Dock = DockStyle.Fill;
                 Controls.Add(m_oViewer.ViewerControl);
@@ -72,8 +73,8 @@ namespace ZALDETIA.SchedulerNET
 
         private void Print()
         {
-            m_oViewer.GetDocument().PrintDocument(true, false, false);
-            PrintClicked = true;
+            if (m_oViewer.GetDocument().PrintDocument(true, false, false))
+                PrintClicked = true;
         }
     }
 }
