@@ -291,5 +291,56 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Single(searches);
             }
         }
+
+        /// <summary>The server: keeps the faxes queued.</summary>
+        private class FaxServer : ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL
+        {
+            public List<FaxQueueData> Queued = new List<FaxQueueData>();
+
+            public override void SaveFaxQueueData(FaxQueueData data)
+            {
+                Queued.Add(data);
+            }
+        }
+
+        private class InvoiceReports : RecordingDataAccess
+        {
+            public System.Collections.ArrayList Reports = new System.Collections.ArrayList();
+
+            public override System.Collections.ArrayList GetAllActiveReportsForReportTypeAndAllSubreports(SchedulerActiveReportTypes Type)
+            {
+                return Reports;
+            }
+        }
+
+        [Fact]
+        public void AFaxedInvoiceCarriesItsSubreportsLines()
+        {
+            RecordingDataAccess config = RecordingDataAccess.Configured("");
+            InvoiceReports data = new InvoiceReports();
+            data.Initialize("", "", "", Guid.Empty, config.SchedulerConfiguration, null, "");
+            data.Reports.Add(new SchedulerActiveReport { Name = "Invoice Lines", RecordSetPattern = "/Invoice/Lines/Line",
+                Definition = "<Report><Section Type=\"Detail\"><TextBox DataField=\"Description\" /></Section></Report>" });
+            FaxServer server = new FaxServer();
+            ZALDETIA.ApplicationObject.clsApplicationObject app = new ZALDETIA.ApplicationObject.clsApplicationObject { User = new ZALDETIA.User.clsUser { UserID = Guid.NewGuid() }, RemoteDataAccessSQL = server };
+            string file = System.IO.Path.GetTempFileName();
+            System.IO.File.WriteAllText(file, "<Invoice><Number>1001</Number><Lines><Line><Description>Bay window</Description></Line></Lines></Invoice>");
+            try
+            {
+                InvoiceReportingLogic logic = new InvoiceReportingLogic(new System.Collections.ArrayList(), false, config.SchedulerConfiguration, null, app, null, data);
+                logic.UpdateInvoiceInfo(Guid.NewGuid(), "1001", (int)FaxEmailMethods.Fax);
+                logic.AddDataSourcePath(file);
+                logic.FaxReportsWithoutCreatingData(new System.Collections.ArrayList { new SchedulerActiveReport { Name = "Invoice", RecordSetPattern = "/Invoice",
+                    Definition = "<Report><Section Type=\"Detail\"><TextBox DataField=\"Number\" /></Section><Section Type=\"ReportFooter\"><SubReport Name=\"lines\" ReportName=\"Invoice Lines\" /></Section></Report>" } });
+            }
+            finally
+            {
+                System.IO.File.Delete(file);
+            }
+
+            string pdf = System.Text.Encoding.GetEncoding(28591).GetString(Assert.Single(server.Queued).FaxData);
+            Assert.Contains("(1001)", pdf);
+            Assert.Contains("(Bay window)", pdf);
+        }
     }
 }

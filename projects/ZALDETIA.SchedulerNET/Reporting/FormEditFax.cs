@@ -11,7 +11,7 @@ using ZALDETIA.ApplicationObject;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
-    /// Faxes a report: runs it over its data file, and queues it as a PDF in the server's fax queue
+    /// Faxes a report: runs it over its data file (its subreports from the reports handed in), and queues it as a PDF in the server's fax queue
     /// (the fax server sends from there) with the number and header the user gives. Shown, it asks
     /// for them; NoDisplayedFax and SendMultipleFaxes queue the next report with the last ones given.
     /// </summary>
@@ -20,6 +20,7 @@ namespace ZALDETIA.SchedulerNET
         private static string s_sLastFaxNumber = string.Empty;
         private readonly clsApplicationObject m_oAppObject;
         private readonly string m_sDataSourcePath, m_sDefinition, m_sRecordSetPattern, m_sParentID;
+        private readonly ArrayList m_oAllReports;
         private readonly FaxDataParentIDTypes m_eParentType;
         private readonly ActiveReportLayoutType m_eLayoutType;
         private readonly List<ScriptReference> m_oScriptReferences;
@@ -35,6 +36,7 @@ namespace ZALDETIA.SchedulerNET
             m_sDataSourcePath = DataSourcePath;
             m_sDefinition = Definition;
             m_sRecordSetPattern = RecordSetPattern;
+            m_oAllReports = AllReports;
             m_eParentType = ParentType;
             m_sParentID = ParentID;
             m_eLayoutType = LayoutType;
@@ -80,6 +82,7 @@ namespace ZALDETIA.SchedulerNET
             {
                 using (ActiveReportWrapper report = new ActiveReportWrapper(m_eLayoutType, m_oScriptReferences, m_sDefinition, m_sRecordSetPattern, m_sDataSourcePath))
                 {
+                    report.LoadSubReports(m_sDataSourcePath, true, m_oAllReports);
                     report.RunReport(m_iTimeout, false);
                     report.GetDocument().ExportPDFToFile(pdf);
                 }
