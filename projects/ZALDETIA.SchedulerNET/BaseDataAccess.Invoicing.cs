@@ -230,9 +230,14 @@ namespace ZALDETIA.SchedulerNET
         }
 
         #region Reports
+        /// <summary>The reports of the rows; one read with its layout takes its page settings from it, as 104's LoadSerialization does.</summary>
         private static ArrayList FillReports(DataTable Table)
         {
-            return new ArrayList(FillList<SchedulerActiveReport>(Table));
+            List<SchedulerActiveReport> reports = FillList<SchedulerActiveReport>(Table);
+            foreach (SchedulerActiveReport report in reports)
+                if (!string.IsNullOrEmpty(report.Definition))
+                    report.SetDefinition(report.Definition, report.LayoutType, report.ScriptReferences);
+            return new ArrayList(reports);
         }
 
         public virtual ActiveReport GetActiveReport(int ReportID)

@@ -55,5 +55,38 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal("", loaded.LoadSerialization(doc.DocumentElement));
             Assert.Equal("Yes", Assert.Single(loaded.AssemblyInstructions).Value);
         }
+
+        /// <summary>The scheduler database: its stored reports.</summary>
+        private class StoredReports : RecordingDataAccess
+        {
+            public System.Data.DataTable Reports = new System.Data.DataTable();
+
+            protected override System.Data.DataTable Query(string procedure, params object[] parameters)
+            {
+                return procedure == "GetAllScheduleActiveReports" ? Reports : base.Query(procedure, parameters);
+            }
+        }
+
+        [Fact]
+        public void PrintingAStoredReportWithoutAPrinterAsksForOne()
+        {
+            RecordingDataAccess config = RecordingDataAccess.Configured("");
+            StoredReports data = new StoredReports();
+            data.Initialize("", "", "", System.Guid.Empty, config.SchedulerConfiguration, null, "");
+            data.Reports.Columns.Add("Name");
+            data.Reports.Columns.Add("Definition");
+            data.Reports.Columns.Add("RecordSetPattern");
+            data.Reports.Rows.Add("Packing Slip", "<Report PaperWidth=\"8.5\" PaperHeight=\"14\"><Section Type=\"Detail\" /></Report>", "/PackingSlips/PackingSlip");
+            System.Collections.ArrayList reports = data.GetAllScheduleActiveReports(true, null, SchedulerActiveReportTypes.PackingSlip);
+            string file = System.IO.Path.GetTempFileName();
+            ((TormeVex.IActiveReport)reports[0]).DataSourceFileName = file;
+            ViewReportingLogic logic = new ViewReportingLogic(data, config.SchedulerConfiguration);
+
+            List<string> asked = MessageBoxCloser.Answer(() => logic.PrintReportsWithoutCreatingData(reports), dialog => System.Windows.Forms.DialogResult.Cancel);
+            System.IO.File.Delete(file);
+
+            Assert.Equal(new[] { "Print Packing Slip" }, asked);
+            Assert.Equal(System.Windows.Forms.DialogResult.Cancel, logic.DialogResult);
+        }
     }
 }
