@@ -113,7 +113,10 @@ namespace ZALDETIA.SchedulerNET.Tests
             MessageBoxCloser.Answer(() => Find<Button>(selection, "btnViewReport").PerformClick(), dialog =>
             {
                 if (dialog is ReportViewer)
+                {
                     asked = MessageBoxCloser.Run(() => dialog.Controls.OfType<Button>().First(b => b.Text == "Print").PerformClick());
+                    File.Delete(((SchedulerActiveReport)m_oData.ScheduleReports[0]).DataSourceFileName);
+                }
                 return DialogResult.OK;
             });
             selection.Dispose();
