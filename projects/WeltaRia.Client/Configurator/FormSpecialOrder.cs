@@ -9,7 +9,7 @@ namespace WeltaRia
     /// <summary>
     /// The built-in special order form of a line (plainest working form): the special order comment, written
     /// on OK to the line's first line item, or to all of them when the brand sets the comments on the child
-    /// lines; where the brand allows custom drawings, a drawing file can be attached to the line.
+    /// lines; where the brand allows custom drawings, a drawing file chosen is attached to the line on OK.
     /// </summary>
     public class FormSpecialOrder : Form
     {
@@ -18,6 +18,7 @@ namespace WeltaRia
         private readonly bool commentsOnChildLines;
         private readonly TextBox comment = new TextBox { Multiline = true, Dock = DockStyle.Fill };
         private readonly Button drawing = new Button { Text = "Drawing..." };
+        private byte[] drawingFile;
 
         public FormSpecialOrder(Icon formIcon, clsLineItemMaster lineItemMaster, bool allowCustomDrawings, bool commentsOnChildLines)
         {
@@ -57,6 +58,11 @@ namespace WeltaRia
             {
                 lineItemMaster.LineItems[i].Comment = comment.Text;
             }
+            if (drawingFile != null)
+            {
+                lineItemMaster.SpecialUnitDrawingNative = drawingFile;
+                lineItemMaster.SpecialUnitDrawingSet = true;
+            }
         }
 
         private void AttachDrawing()
@@ -65,8 +71,7 @@ namespace WeltaRia
             {
                 if (dialog.ShowDialog(this) == DialogResult.OK)
                 {
-                    lineItemMaster.SpecialUnitDrawingNative = File.ReadAllBytes(dialog.FileName);
-                    lineItemMaster.SpecialUnitDrawingSet = true;
+                    drawingFile = File.ReadAllBytes(dialog.FileName);
                 }
             }
         }
