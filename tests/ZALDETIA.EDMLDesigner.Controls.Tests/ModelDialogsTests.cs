@@ -110,15 +110,15 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
             System.Globalization.CultureInfo culture = System.Threading.Thread.CurrentThread.CurrentCulture;
             try
             {
-                // A decimal-comma machine; the box takes a point as a click writes it.
+                // A decimal-comma machine: the boxes take the machine's decimal comma, as 026's own number boxes do.
                 System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
                 AddConnectionPointForm form = new AddConnectionPointForm { NewConnectionPointType = AddConnectionPointControl.NewConnectionPointTypes.AnchorConnectionPoint };
                 form.Show();
                 System.Func<Control, System.Collections.Generic.IEnumerable<TextBox>> boxes = null;
                 boxes = c => c.Controls.OfType<TextBox>().Concat(c.Controls.Cast<Control>().SelectMany(child => boxes(child)));
                 TextBox[] entry = boxes(form).ToArray();
-                entry[1].Text = "1.5";
-                entry[2].Text = "36.25";
+                entry[1].Text = "1,5";
+                entry[2].Text = "36,25";
 
                 // 025's StaticValue writes the point into the PK's code.
                 AnchorConnectionPoint point = Assert.IsType<AnchorConnectionPoint>(form.NewConnectionPoint);

@@ -52,8 +52,8 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
             tbxID.Text = "NewPoint";
             oComponentRenderer.DrawRegionMouseUp += (s, e) =>
             {
-                tbxX.Text = e.TranslatedLocation.X.ToString(CultureInfo.InvariantCulture);
-                tbxY.Text = e.TranslatedLocation.Y.ToString(CultureInfo.InvariantCulture);
+                tbxX.Text = e.TranslatedLocation.X.ToString(CultureInfo.CurrentCulture);
+                tbxY.Text = e.TranslatedLocation.Y.ToString(CultureInfo.CurrentCulture);
             };
             tbxID.TextChanged += (s, e) => UpdateNewConnectionPoint();
             tbxX.TextChanged += (s, e) => UpdateNewConnectionPoint();
@@ -83,8 +83,8 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
         {
             double dX, dY;
             NewConnectionPoint = null;
-            if (tbxID.Text.Length > 0 && double.TryParse(tbxX.Text, NumberStyles.Float, CultureInfo.InvariantCulture, out dX)
-                && double.TryParse(tbxY.Text, NumberStyles.Float, CultureInfo.InvariantCulture, out dY))
+            if (tbxID.Text.Length > 0 && double.TryParse(tbxX.Text, NumberStyles.Float, CultureInfo.CurrentCulture, out dX)
+                && double.TryParse(tbxY.Text, NumberStyles.Float, CultureInfo.CurrentCulture, out dY))
             {
                 AConnectionPoint oPoint = NewConnectionPointType == NewConnectionPointTypes.AnchorConnectionPoint
                     ? (AConnectionPoint)new AnchorConnectionPoint() : new GenericConnectionPoint();
