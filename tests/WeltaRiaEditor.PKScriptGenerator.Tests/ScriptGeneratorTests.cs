@@ -200,6 +200,30 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         [Fact]
+        public void AShowRuleOfAPKThatKeepsTheQAScriptHistoryCompilesAndShowsItsAnswerWhereItsConditionHolds()
+        {
+            // From standard PK 1019.1 the generator logs each answer shown or hidden in the Q&A script history.
+            var data = new RulesInMemory { StandardPKVersion = "1038.0.0.0" };
+            RuleDefinition rule = HideColonialWhereWhite();
+            rule.ActionInformation.Action = SRActions.Show;
+            data.Rules[SimpleRuleTypes.WindowQAFilter] = new RuleDefinitionList { rule };
+            data.Scripts[105] = FilterHead + "End Class\n";
+            var messages = new List<string>();
+
+            Assert.True(WindowFilterEntry(data, messages).GenerateScript(null), string.Join(Environment.NewLine, messages));
+            Assert.Contains("SharedLibrary.QAHistoryActions.Show", data.Scripts[105]);
+            var filter = Compiled(data.Scripts[105]);
+            WeltaRia.AWindow white = Unit("White"), bronze = Unit("Bronze");
+            white.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible = false;
+            bronze.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible = false;
+            filter.WindowQuestionFiltering(white);
+            filter.WindowQuestionFiltering(bronze);
+
+            Assert.True(white.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+            Assert.False(bronze.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+        }
+
+        [Fact]
         public void TheOrchestratorReportsAnEmptyLibraryEntryAndSavesNothing()
         {
             var data = new RulesInMemory();

@@ -10,6 +10,10 @@ Partial Public Class SharedLibrary
         MakeInVisible
         Hide
         ModifyQuestionAnswer
+        ' The entries the editor's script generator (271) writes into a PK's rules.
+        Show
+        InitialSet
+        SetDefaultAnswer
     End Enum
 
     ''' <summary>
