@@ -6,14 +6,26 @@ namespace WeltaRiaEditor.TemplatesLogicCore
     {
         /// <summary>
         /// Deletes a lookup table and logs the deletion, as a save logs its change (015's
-        /// frmLookUps).
+        /// frmLookUps). The data access reads a BOM table under BillOfMaterials and deletes it under BOMLookups.
         /// </summary>
         public static void DeleteLookup(IEditorDataAccess dataAccess, PKChangeControl changeControl, int lookupID, RuleLookupUseTypes useType)
         {
-            RuleLookup lookup = dataAccess.GetRuleLookupTable(useType, lookupID);
+            RuleLookup lookup = dataAccess.GetRuleLookupTable(useType == RuleLookupUseTypes.BOMLookups ? RuleLookupUseTypes.BillOfMaterials : useType, lookupID);
             dataAccess.DeleteRuleLookupTable(lookupID, useType);
             if (changeControl != null && lookup != null)
-                changeControl.SaveRuleLookUpChange(lookup, ChangeControlActions.Delete);
+                SaveLookupChange(changeControl, lookup, useType, ChangeControlActions.Delete);
+        }
+
+        /// <summary>
+        /// Logs the lookup's change; a BOM Generator table (BOMLookups) as a BOM lookup, as 277's change
+        /// control logs a BOM table (its BOM use type) and the BOM replace below logs it.
+        /// </summary>
+        private static void SaveLookupChange(PKChangeControl changeControl, RuleLookup lookup, RuleLookupUseTypes useType, ChangeControlActions action)
+        {
+            if (useType == RuleLookupUseTypes.BOMLookups)
+                changeControl.SaveBOMLookupChange(lookup, ChangeControlObjectTypes.BOMLookup, action);
+            else
+                changeControl.SaveRuleLookUpChange(lookup, action);
         }
     }
 }

@@ -40,7 +40,8 @@ namespace WeltaRiaEditor.TemplatesLogicCore
         /// Saves the table under the name: a new table (lookupID 0 or less) gets its attribute group,
         /// table row and columns; an existing one is renamed and, when its columns differ from the
         /// saved ones, gets the new columns (columnsChanged: the scripts that read it must be
-        /// updated). The records replace the table's saved records.
+        /// updated). The records replace the table's saved records. The data access reads a BOM table
+        /// under BillOfMaterials and saves it under BOMLookups.
         /// </summary>
         public static void SaveNonDimLookup(IEditorDataAccess dataAccess, PKChangeControl changeControl, RuleLookupAttrRecordList records,
             string lookupName, int lookupID, bool notesChanged, out bool columnsChanged)
@@ -52,7 +53,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             if (existing)
             {
                 lookup.ID = lookupID;
-                RuleLookup saved = dataAccess.GetRuleLookupTable(lookup.UseType, lookupID);
+                RuleLookup saved = dataAccess.GetRuleLookupTable(lookup.UseType == RuleLookupUseTypes.BOMLookups ? RuleLookupUseTypes.BillOfMaterials : lookup.UseType, lookupID);
                 lookup.GroupID = saved.GroupID;
                 columnsChanged = !SameColumns(saved.Columns, lookup.Columns);
                 dataAccess.UpdateRuleLookupAttributesGroup(lookupName, lookup.GroupID, lookup.UseType);
@@ -98,7 +99,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                 }
                 else
                 {
-                    changeControl.SaveRuleLookUpChange(lookup, existing ? ChangeControlActions.Alter : ChangeControlActions.Create);
+                    SaveLookupChange(changeControl, lookup, lookup.UseType, existing ? ChangeControlActions.Alter : ChangeControlActions.Create);
                 }
             }
         }

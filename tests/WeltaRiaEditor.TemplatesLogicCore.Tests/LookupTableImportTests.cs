@@ -140,8 +140,8 @@ namespace WeltaRiaEditor.TemplatesLogicCore.Tests
 
             var logged = dataAccess.Calls.Where(c => c.MethodName == "SaveChangeControlChange").ToList();
             Assert.Equal(new object[] { (int)ChangeControlActions.Create, (int)ChangeControlActions.Delete }, logged.Select(c => c.Args[0]));
-            Assert.EndsWith(" Table Lengths has been created.", (string)logged[0].Args[5]);
-            Assert.EndsWith(" Table Lengths has been deleted.", (string)logged[1].Args[5]);
+            Assert.Equal("The BOM Lookup table Lengths has been created.", logged[0].Args[5]);
+            Assert.Equal("The BOM Lookup table Lengths has been deleted.", logged[1].Args[5]);
         }
     }
 }
