@@ -157,9 +157,10 @@ namespace WeltaRia
         {
         }
 
-        /// <summary>Sets up the window after its answers are loaded; a PK class adds its own.</summary>
+        /// <summary>Sets up the window after its answers are loaded: it takes its grille engine from its data access; a PK class adds its own.</summary>
         public virtual void InitializeWindowAfterLoad()
         {
+            GrilleEngine = (WeltaRia.Grille.AGrilleEngine)DataAccess.GetGrilleEngine();
         }
 
         /// <summary>Takes the answers of the given templates; a PK class applies them.</summary>

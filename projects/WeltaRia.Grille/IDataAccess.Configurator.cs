@@ -6,6 +6,7 @@ namespace WeltaRia.Data
         string ConfiguratorImagesPath { get; }
         System.Globalization.CultureInfo ReportsCulture { get; set; }
         object GetLibrary();
+        object GetGrilleEngine();
         int GetTokenNodeID(string tokenNodeName);
         object GetWindowGroupStandardObject();
         object GetWindowSet(int WSID);

@@ -189,6 +189,13 @@ namespace PKTestHarness.Tests
             Assert.StartsWith("<leadtime version=\"1.0\"><LI ID=\"" + Lines()[0].LineItems[0].ID + "\"", Click("menuItemViewLeadTime").Single());
         }
 
+        /// <summary>The line's e-mail messages, one list per mulled group (172 reads them off its first window's grille engine, which the data access hands each window it loads).</summary>
+        [Fact]
+        public void ViewEmailXmlShowsTheLinesEmailMessages()
+        {
+            Assert.Equal(new[] { "<EmailMessageGroup><EmailMessageList /></EmailMessageGroup>" }, Click("menuItemViewEmailXML"));
+        }
+
         [Fact]
         public void AboutShowsTheProgramsName()
         {

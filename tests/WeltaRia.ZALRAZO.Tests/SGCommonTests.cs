@@ -29,6 +29,7 @@ namespace WeltaRia.ZALRAZO.Tests
             public Hashtable ProductGroups { get { return new Hashtable(); } }
             public string ConnectionString { get { return ""; } }
             public TormeVex.Preferences.clsPreferencesList GetPreferences(System.Collections.Generic.List<int> Brands) { return new TormeVex.Preferences.clsPreferencesList(); }
+            public object GetGrilleEngine() { return null; }
             public object GetGrilleAppClass(int GAI, string monikeranddll) { return null; }
             public object GetGrillePatternClass(int GPI, string monikeranddll) { return null; }
             public object GetMullWindowGroupClass(int WrapID) { return null; }

@@ -437,6 +437,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 "public override void ApplyLayoutChangesWrap() { if (Windows.Count == 0) Windows.Add((WeltaRia.AWindow)((WeltaRia.Data.LocalDataAccess)DataAccess).GetWindow(12)); } } }");
             CompilePK(Path.Combine(pkFolder, "w", "W12.dll"), "namespace WeltaRia.LoadedWindows { public class WID12 : WeltaRia.Window { } }");
             CompilePK(Path.Combine(pkFolder, "library", "Library.dll"), "namespace WeltaRia.Library { public class Library : WeltaRia.VSALibrary { } }");
+            CompilePK(Path.Combine(pkFolder, "ge", "GrilleEngine.dll"), "namespace WeltaRia.GrilleEngine { public class VSAGrilleEngine : WeltaRia.Grille.clsGrilleEngine { } }");
             Directory.CreateDirectory(Path.Combine(pkFolder, "windowgroup"));
             File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WindowGroup.dll"), Path.Combine(pkFolder, "windowgroup", "WindowGroup.dll"));
             // Its PK library 220, which draws each window (the build's reads the brand database over OleDb, which Mono lacks).

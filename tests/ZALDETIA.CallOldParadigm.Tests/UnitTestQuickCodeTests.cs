@@ -43,6 +43,16 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 bool configured = (bool)typeof(RunUnitTestLogic).GetMethod("RunConfiguration", BindingFlags.NonPublic | BindingFlags.Instance)
                     .Invoke(new RunUnitTestLogic(new UnitTestOptions(), null, toolsConfig), arguments);
                 Assert.True(configured, (string)arguments[2]);
+
+                // A window set case (the template's WSID and number wide): 172 sets up and applies each window's
+                // grilles through its engine, which the data access hands the window it loads (it had none).
+                DataRowInfo windowSetCase = new DataRowInfo { WindowSetID = 7, NumberWide = 1 };
+                arguments = new object[] { configurator, windowSetCase, null };
+                configured = (bool)typeof(RunUnitTestLogic).GetMethod("RunConfiguration", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(new RunUnitTestLogic(new UnitTestOptions(), null, toolsConfig), arguments);
+                Assert.True(configured, (string)arguments[2]);
+                // The window holds the brand's engine (its PK's GrilleEngine.dll).
+                Assert.Equal("WeltaRia.GrilleEngine.VSAGrilleEngine", ((WindowAndDoorConfigurator)configurator).Windowgroup.WindowSets[0].Windows[0].GrilleEngine.GetType().FullName);
             }
             finally
             {
