@@ -190,6 +190,10 @@ Public Class WindowGroupTests
             Return Nothing
         End Function
 
+        Public Function GetGrilleEngine() As Object Implements WeltaRia.Data.IDataAccess.GetGrilleEngine
+            Return Nothing
+        End Function
+
         Public Function GetTokenNodeID(ByVal tokenNodeName As String) As Integer Implements WeltaRia.Data.IDataAccess.GetTokenNodeID
             Return 0
         End Function
