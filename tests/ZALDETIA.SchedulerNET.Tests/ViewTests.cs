@@ -88,5 +88,21 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal(new[] { "Print Packing Slip" }, asked);
             Assert.Equal(System.Windows.Forms.DialogResult.Cancel, logic.DialogResult);
         }
+
+        [Fact]
+        public void ViewingAReportWhoseExpressionFailsSaysWhyAndShowsNoEmptyReport()
+        {
+            RecordingDataAccess config = RecordingDataAccess.Configured("");
+            string file = System.IO.Path.GetTempFileName();
+            System.IO.File.WriteAllText(file, "<PackingSlips><PackingSlip /></PackingSlips>");
+            SchedulerActiveReport report = new SchedulerActiveReport { Name = "Packing Slip", DataSourceFileName = file, RecordSetPattern = "/PackingSlips/PackingSlip",
+                Definition = "<Report><Section Type=\"Detail\"><TextBox DataField=\"/PackingSlips/[\" /></Section></Report>" };
+            ViewReportingLogic logic = new ViewReportingLogic(config, config.SchedulerConfiguration);
+
+            List<string> said = MessageBoxCloser.Answer(() => logic.ViewReportWithoutCreatingData(report), dialog => System.Windows.Forms.DialogResult.OK);
+            System.IO.File.Delete(file);
+
+            Assert.NotEqual("Packing Slip", Assert.Single(said));
+        }
     }
 }

@@ -37,7 +37,7 @@ namespace ZALDETIA.SchedulerNET
             m_oDataAccess = DataAccess;
         }
 
-        /// <summary>Runs the report on the data file; false (with the error shown) when it could not.</summary>
+        /// <summary>Runs the report on the data file; false (with the error shown, as 142's invoice viewer shows a failed expression) when it could not.</summary>
         public bool DisplayReport(string Path, string ReportName, string XMLDefinition, string RecordSetPattern, ArrayList AllActiveReports,
             ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences)
         {
@@ -48,6 +48,11 @@ namespace ZALDETIA.SchedulerNET
                 if (subReports != null && subReports.Count > 0)
                     m_oReport.LoadSubReports(Path, true, subReports);
                 m_oReport.RunReport(false);
+                if (!string.IsNullOrEmpty(m_oReport.ExpressionErrorMessage))
+                {
+                    ZALDETIA.Reporting.ReportHelper.DisplayTimeoutMessageBox(m_oReport.ExpressionErrorMessage);
+                    return false;
+                }
                 m_oViewer = new ActiveReportViewer(LayoutType);
                 m_oViewer.ToolClickHandler = (ToolID, ToolCaption) => PrintClicked = true;
                 m_oViewer.SetDocument(m_oReport);
