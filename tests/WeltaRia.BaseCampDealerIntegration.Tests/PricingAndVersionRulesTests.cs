@@ -25,13 +25,16 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
             oCanceled.Canceled = CanceledStatus.Canceled;
             oMaster.LineItems.Add(oCanceled);
             oQuote.AddLineItemMaster(oMaster);
-            ClientTaxCode oTaxCode = new ClientTaxCode { SurTaxRate = 0.1m, SurTaxLimit = 50 };
+            ClientTaxCode oTaxCode = new ClientTaxCode { SurTaxRate = 10, SurTaxLimit = 50 };
 
             QuotePricingTotals oTotals = Pricing.GetQuoteTotals(oQuote, new QuotePricingParams { TaxCode = oTaxCode });
 
             Assert.Equal(100, oTotals.DealerGrandTotal);
             Assert.Equal(150 + 7 + 5 + 20, oTotals.CustomerGrandTotal, 6);
             Assert.Equal(120, oTotals.TotalListPrice);
+
+            oTaxCode.SurTaxLimit = 0;
+            Assert.Equal(150 + 7 + 20, Pricing.GetQuoteTotals(oQuote, new QuotePricingParams { TaxCode = oTaxCode }).CustomerGrandTotal, 6);
         }
 
         [Fact]

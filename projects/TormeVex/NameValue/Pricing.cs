@@ -40,8 +40,8 @@ namespace TormeVex.NameValue
         /// masters that are not canceled or deleted (as 044 and 083 take a live line) and its setup charges: dealer
         /// extended prices with the quote's dealer taxes and charges; customer extended prices with the setup charges,
         /// the customer's labor (bucket percent of the customer price and amount, per unit), the quote's sales tax and
-        /// freight and, with a tax code, its surtax (rate times the lines' customer total up to the surtax limit, or the
-        /// whole total when the limit is 0); list prices, the customer list prices when UseCustomerListPriceCodes.
+        /// freight and, with a tax code, its surtax (its rate, a percent, of the lines' customer total up to the surtax limit;
+        /// none without a limit, as 283's invoice charges it); list prices, the customer list prices when UseCustomerListPriceCodes.
         /// </summary>
         public static TormeVex.Quotation.QuotePricingTotals GetQuoteTotals(TormeVex.Quotation.clsQuotation Quote, TormeVex.Quotation.QuotePricingParams Params)
         {
@@ -68,7 +68,7 @@ namespace TormeVex.NameValue
             if (Params.TaxCode != null)
             {
                 double dLimit = (double)Params.TaxCode.SurTaxLimit;
-                dSurTax = (double)Params.TaxCode.SurTaxRate * (dLimit > 0 ? System.Math.Min(dCustomer, dLimit) : dCustomer);
+                dSurTax = dLimit > 0 ? (double)Params.TaxCode.SurTaxRate / 100 * System.Math.Min(dCustomer, dLimit) : 0;
             }
             oTotals.CustomerGrandTotal = dCustomer + dCharges + Quote.TotalSalesTax + dSurTax + Quote.TotalFreightCharges;
             oTotals.DealerGrandTotalWithoutDiscount = oTotals.DealerGrandTotal;
