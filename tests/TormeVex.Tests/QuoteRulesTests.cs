@@ -41,18 +41,19 @@ namespace TormeVex.Tests
         [Fact]
         public void HarnessTotals_DealerAndSetupChargeTaxesOnlyWhereTheyAreTaxed()
         {
-            // 272's quote totals add each line's dealer taxes and the setup charges' taxes.
-            clsLineItem taxed = new clsLineItem { DealerIsTaxable = true, Tax1 = 0.05, Tax2 = 0.02, DealerExtendedPrice = 200 };
-            clsLineItem untaxed = new clsLineItem { Tax1 = 0.05, Tax2 = 0.02, DealerExtendedPrice = 200 };
+            // 272's quote totals add each line's dealer taxes and the setup charges' taxes: the
+            // dealer's at the Tax3 and Tax4 percents, as 283's invoice takes them; the customer's at Tax1 and Tax2.
+            clsLineItem taxed = new clsLineItem { DealerIsTaxable = true, Tax1 = 0.08, Tax2 = 0.03, Tax3 = 5, Tax4 = 2, DealerExtendedPrice = 200 };
+            clsLineItem untaxed = new clsLineItem { Tax1 = 0.08, Tax2 = 0.03, Tax3 = 5, Tax4 = 2, DealerExtendedPrice = 200 };
             SetupChargeList charges = new SetupChargeList
             {
-                new SetupCharge { DealerTaxable = TaxCalculationTypes.Tax1, Tax1 = 0.05, Tax2 = 0.02, DealerPrice = 100, CustomerPrice = 150, FreightPct = 0.1f, FreightCharge = 5, FreightTaxable = true },
-                new SetupCharge { DealerTaxable = TaxCalculationTypes.Both, Tax1 = 0.05, Tax2 = 0.02, DealerPrice = 50, CustomerPrice = 80, FreightCharge = 8 }
+                new SetupCharge { DealerTaxable = TaxCalculationTypes.Tax1, Tax1 = 0.05, Tax2 = 0.02, Tax3 = 6, Tax4 = 4, DealerPrice = 100, CustomerPrice = 150, FreightPct = 0.1f, FreightCharge = 5, FreightTaxable = true },
+                new SetupCharge { DealerTaxable = TaxCalculationTypes.Both, Tax1 = 0.05, Tax2 = 0.02, Tax3 = 6, Tax4 = 4, DealerPrice = 50, CustomerPrice = 80, FreightCharge = 8 }
             };
 
             Assert.Equal((10, 4, 0), (Pricing.CalculateDealerTax1(taxed, 0, 0, 0, 0), Pricing.CalculateDealerTax2(taxed, 0, 0, 0, 0), Pricing.CalculateDealerTax1(untaxed, 0, 0, 0, 0)));
-            Assert.Equal(7.5, charges.GetDealerTax1(), 6);
-            Assert.Equal(1, charges.GetDealerTax2(), 6);
+            Assert.Equal(9, charges.GetDealerTax1(), 6);
+            Assert.Equal(2, charges.GetDealerTax2(), 6);
             Assert.Equal(0.07 * 230, charges.GetCustomerSalesTax(), 6);
             Assert.Equal(0.07 * 20, charges.GetTaxableCustomerFreightCharge(), 6);
         }

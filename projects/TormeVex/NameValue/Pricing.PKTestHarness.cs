@@ -24,16 +24,16 @@ namespace TormeVex.NameValue
             }
         }
 
-        /// <summary>The dealer's first tax on the line item: its Tax1 rate on its extended dealer price and the amounts given, when the dealer is taxed.</summary>
+        /// <summary>The dealer's first tax on the line item: its Tax3 rate (a percent, as 283's invoice taxes the dealer) on its extended dealer price and the amounts given, when the dealer is taxed.</summary>
         public static double CalculateDealerTax1(clsLineItem item, double freight, double handling, double misc, double other)
         {
-            return item.DealerIsTaxable ? item.Tax1 * (item.DealerExtendedPrice + freight + handling + misc + other) : 0;
+            return item.DealerIsTaxable ? item.Tax3 / 100 * (item.DealerExtendedPrice + freight + handling + misc + other) : 0;
         }
 
-        /// <summary>The dealer's second tax on the line item, at its Tax2 rate, as CalculateDealerTax1.</summary>
+        /// <summary>The dealer's second tax on the line item, at its Tax4 rate, as CalculateDealerTax1.</summary>
         public static double CalculateDealerTax2(clsLineItem item, double freight, double handling, double misc, double other)
         {
-            return item.DealerIsTaxable ? item.Tax2 * (item.DealerExtendedPrice + freight + handling + misc + other) : 0;
+            return item.DealerIsTaxable ? item.Tax4 / 100 * (item.DealerExtendedPrice + freight + handling + misc + other) : 0;
         }
     }
 }
