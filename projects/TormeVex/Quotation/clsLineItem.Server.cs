@@ -28,18 +28,11 @@ namespace TormeVex.Quotation
             return false;
         }
 
-        /// <summary>Whether the line has any tax data (a field of LineItemsTaxes) to save.</summary>
+        /// <summary>Whether the line has any tax data to save: a field of LineItemsTaxes, the values 173's SaveLineItemsTaxes writes.</summary>
         public bool HasLineItemsTaxesData()
         {
-            foreach (System.Reflection.PropertyInfo property in GetType().GetProperties())
-            {
-                if (property.Name.Contains("Tax") && property.PropertyType.IsValueType && property.GetIndexParameters().Length == 0
-                    && !property.GetValue(this).Equals(Activator.CreateInstance(property.PropertyType)))
-                    return true;
-                if (property.Name.Contains("Tax") && property.PropertyType == typeof(string) && !string.IsNullOrEmpty((string)property.GetValue(this)))
-                    return true;
-            }
-            return false;
+            return !string.IsNullOrEmpty(DealerFreightTaxable) || !string.IsNullOrEmpty(DealerHandlingTaxable) || !string.IsNullOrEmpty(DealerMiscTaxable)
+                || !string.IsNullOrEmpty(TotalSurtaxAmt);
         }
 
         public StopTypeEnum StopType { get; set; }
