@@ -16,7 +16,7 @@ namespace ZALDETIA.ApplicationObject.Tests
         {
             public override ClientTaxCode GetClientTaxCode(int ID)
             {
-                return ID == 7 ? new ClientTaxCode { ID = 7, SurTaxRate = 0.1m } : null;
+                return ID == 7 ? new ClientTaxCode { ID = 7, SurTaxRate = 10, SurTaxLimit = 1000 } : null;
             }
         }
 
