@@ -8,10 +8,10 @@ namespace TormeVex
         /// <summary>A typed number cut (not rounded) to Places decimal places; text that is no number comes back as it is.</summary>
         public static string TruncateDecmial(string Value, float Places)
         {
-            double number;
-            if (!double.TryParse(Value, NumberStyles.Float, CultureInfo.InvariantCulture, out number))
+            decimal number;
+            if (!decimal.TryParse(Value, NumberStyles.Float, CultureInfo.InvariantCulture, out number))
                 return Value;
-            double scale = Math.Pow(10, Math.Max(0, (int)Places));
+            decimal scale = (decimal)Math.Pow(10, Math.Max(0, (int)Places));
             return (Math.Truncate(number * scale) / scale).ToString(CultureInfo.InvariantCulture);
         }
     }
