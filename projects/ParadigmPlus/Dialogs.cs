@@ -88,8 +88,8 @@ namespace WeltaRia.ClientApplication
             : base(Icon, "Fax Queue", "Queued", "Sent", "Fax number", "E-mail", "Tries", "Error")
         {
             this.AppObject = AppObject;
-            m_oStatus.DataSource = Enum.GetValues(typeof(FaxStatuses));
             Controls.Add(m_oStatus);
+            m_oStatus.DataSource = Enum.GetValues(typeof(FaxStatuses));
             m_oStatus.SelectedIndexChanged += delegate { LoadQueue(); };
             Load += delegate { LoadQueue(); };
         }

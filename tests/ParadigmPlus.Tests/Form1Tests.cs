@@ -240,6 +240,7 @@ namespace ParadigmPlus.Tests
                 oDialog.Controls.OfType<FlowLayoutPanel>().Single().Controls.OfType<Button>().Single(b => b.Text == "Set Default").PerformClick();
             });
             oServer.Verify(s => s.SetBraberenviewDefaultFlag(7, BraberenViewTypes.ProjectGrid, true), Times.Once());
+            oServer.Verify(s => s.GetFaxQueueForDisplay(Guid.Empty, FaxStatuses.Pending), Times.Once());
         }
     
         [Fact]
