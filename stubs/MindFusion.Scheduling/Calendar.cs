@@ -103,6 +103,7 @@ namespace MindFusion.Scheduling.WinForms
         private DateTime m_dtDate = DateTime.Today;
         private readonly ToolTip m_oToolTip = new ToolTip();
         private DateTime m_dtToolTipDay;
+        private bool m_bInitializing;
 
         public Calendar()
         {
@@ -129,7 +130,7 @@ namespace MindFusion.Scheduling.WinForms
         public bool ShowToolTips { get; set; }
         public ThemeType Theme { get; set; }
 
-        /// <summary>The first month shown is the month of this date; moving it to another month raises VisibleDateChanged.</summary>
+        /// <summary>The first month shown is the month of this date; moving it to another month raises VisibleDateChanged, except between BeginInit and EndInit.</summary>
         public DateTime Date
         {
             get { return m_dtDate; }
@@ -137,7 +138,7 @@ namespace MindFusion.Scheduling.WinForms
             {
                 DateTime old = m_dtDate;
                 m_dtDate = value.Date;
-                if ((old.Year != m_dtDate.Year || old.Month != m_dtDate.Month) && VisibleDateChanged != null)
+                if ((old.Year != m_dtDate.Year || old.Month != m_dtDate.Month) && !m_bInitializing && VisibleDateChanged != null)
                     VisibleDateChanged(this, new DateChangedEventArgs());
                 Invalidate();
             }
@@ -150,10 +151,12 @@ namespace MindFusion.Scheduling.WinForms
 
         public void BeginInit()
         {
+            m_bInitializing = true;
         }
 
         public void EndInit()
         {
+            m_bInitializing = false;
             Invalidate();
         }
 

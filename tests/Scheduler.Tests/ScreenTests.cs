@@ -19,6 +19,7 @@ namespace ZALDETIA.SchedulerNET.Tests
     public partial class ScreenData : BaseDataAccess
     {
         public Dictionary<DateTime, List<int>> ScheduleExclusions = new Dictionary<DateTime, List<int>>();
+        public int ScheduleExclusionReads;
         public List<string> Writes = new List<string>();
         public DataTable CompleteQueue = Table("WorkOrderNumber", "ShipmentNumber", "QuoteNumber", "AssemblyInstanceNumber", "PartSequenceNumber",
             "UpdateChildAssemblies", "Report", "DateScanned", "HasErrors", "IndexKey", "LockID", "NumAttempts");
@@ -38,6 +39,7 @@ namespace ZALDETIA.SchedulerNET.Tests
 
         public override Dictionary<DateTime, List<int>> GetExclusionDatesForMasterSchedules(DateTime StartDate, DateTime EndDate)
         {
+            ScheduleExclusionReads++;
             return ScheduleExclusions.Where(d => d.Key >= StartDate && d.Key <= EndDate).ToDictionary(d => d.Key, d => d.Value);
         }
 
@@ -530,6 +532,8 @@ namespace ZALDETIA.SchedulerNET.Tests
             using (Form calendarForm = (Form)m_oWindow.OpenScreen("Schedules/Work Calendar"))
             {
                 Calendar month = Find<Calendar>(calendarForm, "mfMonth");
+                // Opening reads the month once (the calendar's move to today, made while it initializes, reads nothing).
+                Assert.Equal(1, m_oData.ScheduleExclusionReads);
                 Assert.Equal(Color.FromArgb(unchecked((int)0xFFF08080)), month.DayStyles.Single(s => s.From == first).Style.Brush.Color);
                 Assert.Equal(Color.FromArgb(unchecked((int)0xFFF08000)), month.DayStyles.Single(s => s.From == first.AddDays(1)).Style.Brush.Color);
 
