@@ -9,13 +9,13 @@ namespace ZALDETIA.ApplicationObject
     {
         /// <summary>
         /// The server's translated preferences (preferences) or global changes (otherwise) of the window and door
-        /// configurator for the current culture; null without the server database.
+        /// configurator for the current culture, the one the translator reads; null without the server database.
         /// </summary>
         public string GetTranslationXml(bool preferences)
         {
             if (RemoteDataAccessSQL == null || LocalDataAccess == null)
                 return null;
-            return RemoteDataAccessSQL.GetTranslatedPrefsGlobalChanges(CultureInfo.CurrentUICulture.LCID, !preferences,
+            return RemoteDataAccessSQL.GetTranslatedPrefsGlobalChanges(CultureInfo.CurrentCulture.LCID, !preferences,
                 LocalDataAccess.GetConfiguratorID(TormeVex.ConfiguratorTypes.WindowAndDoor));
         }
 
