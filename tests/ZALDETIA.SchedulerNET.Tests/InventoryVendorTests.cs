@@ -259,6 +259,26 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void AVendorPartIsSavedAtTheLocationChosenAfterTheItemCodeIsLeft()
+        {
+            m_oData.Locations.Add(new ItemLocation { ItemMasterID = 42, BranchID = 3, Branch = "Main" });
+            m_oData.Locations.Add(new ItemLocation { ItemMasterID = 42, BranchID = 4, Branch = "North" });
+            AddEditVendor editor = OpenVendor(7);
+
+            Assert.True(WithPartDialog(() => Click(editor, "tsbtnVendorPartAdd"), part =>
+            {
+                TextBox code = Find<TextBox>(part, "txtItemCode");
+                code.Text = "HINGE";
+                typeof(Control).GetMethod("OnLeave", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(code, new object[] { EventArgs.Empty });
+                Find<ComboBox>(part, "cboLocation").SelectedIndex = 1;
+                Find<TextBox>(part, "txtPartNumber").Text = "AC-100";
+                Find<TextBox>(part, "txtCost").Text = "2.5";
+            }));
+
+            Assert.Equal(new[] { "part AC-100 of item 42 at 4" }, m_oData.Writes);
+        }
+
+        [Fact]
         public void TheVendorPartDialogRefusesAnItemCodeNoItemHasAndAPartWithoutANumber()
         {
             AddEditVendor editor = OpenVendor(7);

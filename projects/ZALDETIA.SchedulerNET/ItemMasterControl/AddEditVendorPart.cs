@@ -155,6 +155,8 @@ namespace ZALDETIA.ItemMasterControl
         {
             if (txtItemCode.ReadOnly || m_oDataAccess == null)
                 return;
+            // The location chosen stays chosen when the item's locations are read again (OK reads them too).
+            LocationEntry chosen = cboLocation.SelectedItem as LocationEntry;
             cboLocation.Items.Clear();
             m_iItemID = txtItemCode.Text.Trim().Length == 0 ? 0 : m_oDataAccess.GetInventoryItemIDByCode(txtItemCode.Text.Trim());
             if (m_iItemID == 0)
@@ -162,7 +164,7 @@ namespace ZALDETIA.ItemMasterControl
             foreach (ItemLocation location in m_oDataAccess.GetItemLocation(m_iItemID))
                 cboLocation.Items.Add(new LocationEntry(location.BranchID, location.Branch));
             if (cboLocation.Items.Count > 0)
-                cboLocation.SelectedIndex = 0;
+                cboLocation.SelectedIndex = Math.Max(0, cboLocation.Items.Cast<LocationEntry>().ToList().FindIndex(l => chosen != null && l.BranchID == chosen.BranchID));
         }
 
         private void btnOK_Click(object sender, EventArgs e)
