@@ -101,10 +101,10 @@ namespace ZALDETIA.Controls.RenderControl.Primes
             }
         }
 
-        /// <summary>An arc from one absolute angle to another, in degrees.</summary>
+        /// <summary>An arc from one absolute angle to another, in degrees: clockwise where the end is the smaller; Reverse goes the other way round.</summary>
         public static DrawArc GenerateFromAbsoluteStartEndAngles(float CenterX, float CenterY, float Radius, float StartAngle, float EndAngle, bool Reverse, float LineWidth, Color LineColor, int LineStyle)
         {
-            return Reverse
+            return Reverse != (EndAngle < StartAngle)
                 ? new DrawArc(CenterX, CenterY, Radius, EndAngle, StartAngle, LineWidth, LineColor, LineStyle)
                 : new DrawArc(CenterX, CenterY, Radius, StartAngle, EndAngle, LineWidth, LineColor, LineStyle);
         }

@@ -26,6 +26,19 @@ Public Class DrawingTests
     End Sub
 
     <Fact>
+    Public Sub ASimplifiedLayerKeepsARegionsArcAsTheArcItSweeps()
+        ' A region arc starting at 30 degrees and sweeping 90 clockwise on screen runs from 240 to 330 with y up.
+        Dim region As New ZALDETIA.Controls.RenderControl.Primes.DrawRegion
+        region.AddArc(0, 0, 10, 30, 90)
+        Dim layer As New ZALDETIA.Controls.RenderControl.Primes.LayerContainer("Glass")
+        layer.AddPrime(region)
+
+        Dim arc = DirectCast(New SharedLibrary.DrawingHelpers().GenerateSimplifiedPrimesLayer(layer).oPrimes(0), ZALDETIA.Controls.RenderControl.Primes.DrawArc)
+
+        Assert.Equal((240.0F, 330.0F), (arc.StartAngle, arc.EndAngle))
+    End Sub
+
+    <Fact>
     Public Sub AForgentCasementsGlassComesAQuarterCloserToTheNarrowMullPostBesideIt()
         Using database As New LocalDatabase()
             Dim group As New WindowGroup
