@@ -10,7 +10,7 @@ Partial Public MustInherit Class SunburstBasePattern
     Public Overridable Sub ApplySpokeBars(ByVal oGlass As Glass, ByRef applylayoutProperties As ApplyLayoutPropertiesSunburst)
         Dim joinery As JoineryInfoSunburst = GetJoineryTypeForPatternSunburst(oGlass)
         Dim centerX As Single = oGlass.DOStartX + oGlass.DOWidth / 2
-        Dim centerY As Single = oGlass.DOStartY + oGlass.DOHeight
+        Dim centerY As Single = oGlass.DOStartY
         With applylayoutProperties
             If .RadiusBarList.Count > 0 Then
                 centerX = .RadiusBarList(0).CenterX
@@ -23,7 +23,7 @@ Partial Public MustInherit Class SunburstBasePattern
                     AndAlso joinery.StaticSpokeAngles.Length = .NumSpokes Then
                     degrees = joinery.StaticSpokeAngles(i - 1)
                 End If
-                .SpokeBarList.Add(GetGrilleBarRoutines.GetLineGrilleBar(oGlass, centerX, centerY, CSng(-degrees * Math.PI / 180), .BarThickness))
+                .SpokeBarList.Add(GetGrilleBarRoutines.GetLineGrilleBar(oGlass, centerX, centerY, CSng(degrees * Math.PI / 180), .BarThickness))
             Next
         End With
     End Sub

@@ -6,11 +6,11 @@ Imports Xunit
 
 Public Class SunburstPatternTests
 
-    ''' <summary>A half round pane of the given radius (its center on the sill), with sunburst pattern n loaded through the class factory.</summary>
+    ''' <summary>A half round pane of the given radius (its center on the sill, y up as the model has it), with sunburst pattern n loaded through the class factory.</summary>
     Private Shared Function LoadSunburst(id As String, radius As Single, spokes As Integer) As AGrillePattern
         Dim pane As New Glass With {.DOWidth = radius * 2, .DOHeight = radius, .Width = radius * 2, .Height = radius, .GlassShape = WindowTypes.Half_Circle}
-        pane.DOSegments.AddLineSegment(radius * 2, radius, 0, radius)
-        pane.DOSegments.Add(New RadiusSegment(radius, radius, radius, CSng(Math.PI), CSng(Math.PI)))
+        pane.DOSegments.AddLineSegment(radius * 2, 0, 0, 0)
+        pane.DOSegments.Add(New RadiusSegment(radius, radius, 0, CSng(Math.PI), CSng(-Math.PI)))
         Return LoadSunburst(id, pane, spokes)
     End Function
 
@@ -35,9 +35,9 @@ Public Class SunburstPatternTests
             Dim angles As New List(Of Double)
             For Each spoke In pattern.GrilleBars
                 Dim ends = {New PointF(spoke.DrawStartX, spoke.DrawStartY), New PointF(spoke.DrawEndX, spoke.DrawEndY)}
-                Dim outer = ends.OrderBy(Function(p) Math.Abs(p.Y - size.Radius) + Math.Abs(p.X - size.Radius)).Last()
-                Assert.Equal(size.Radius, CSng(Math.Sqrt((outer.X - size.Radius) ^ 2 + (outer.Y - size.Radius) ^ 2)), 2)
-                angles.Add(Math.Round(Math.Atan2(size.Radius - outer.Y, outer.X - size.Radius) * 180 / Math.PI, 2))
+                Dim outer = ends.OrderBy(Function(p) Math.Abs(p.Y) + Math.Abs(p.X - size.Radius)).Last()
+                Assert.Equal(size.Radius, CSng(Math.Sqrt((outer.X - size.Radius) ^ 2 + outer.Y ^ 2)), 2)
+                angles.Add(Math.Round(Math.Atan2(outer.Y, outer.X - size.Radius) * 180 / Math.PI, 2))
             Next
             Assert.Equal(Enumerable.Range(1, size.Spokes).Select(Function(i) Math.Round(180.0 * i / (size.Spokes + 1), 2)), angles.OrderBy(Function(a) a))
         Next
@@ -47,32 +47,32 @@ Public Class SunburstPatternTests
     Public Sub AFrameRadiusPaneReadsItsFrameRadiusDimensionForItsSpokes()
         ' A 40 by 30 pane: 20 high sides under an arc of radius 25 (the window's "Frame Radius" dimension).
         Dim pane As New Glass With {.DOWidth = 40, .DOHeight = 30, .Width = 40, .Height = 30, .GlassShape = WindowTypes.Frame_Radius}
-        pane.DOSegments.AddLineSegment(40, 30, 0, 30)
-        pane.DOSegments.AddLineSegment(0, 30, 0, 10)
-        pane.DOSegments.Add(New RadiusSegment(20, 25, 25, CSng(Math.PI + Math.Atan(0.75)), CSng(Math.PI - 2 * Math.Atan(0.75))))
-        pane.DOSegments.AddLineSegment(40, 10, 40, 30)
+        pane.DOSegments.AddLineSegment(40, 0, 0, 0)
+        pane.DOSegments.AddLineSegment(0, 0, 0, 20)
+        pane.DOSegments.Add(New RadiusSegment(20, 25, 5, CSng(Math.PI - Math.Atan(0.75)), CSng(2 * Math.Atan(0.75) - Math.PI)))
+        pane.DOSegments.AddLineSegment(40, 20, 40, 0)
         Dim pattern = LoadSunburst("1311", pane, 3)
         pattern.window.Dimensions.Add(New Dimension With {.BackendName = "Frame Radius", .Value = 25})
         pattern.ApplyLayout()
 
         ' Three spokes from the center of the sill: the outer two to the tops of the sides, the middle one up the
         ' inside radius the frame radius gives (it read the dimension as "FRAME RADIUS", which no window holds).
-        Assert.Equal({"0 10", "20 5.64", "40 10"}, pattern.GrilleBars.OrderBy(Function(b) b.DrawEndX).Select(Function(b) b.DrawEndX & " " & Math.Round(b.DrawEndY, 2)))
-        Assert.All(pattern.GrilleBars, Sub(b) Assert.Equal({20.0F, 30.0F}, {b.DrawStartX, b.DrawStartY}))
+        Assert.Equal({"0 20", "20 24.36", "40 20"}, pattern.GrilleBars.OrderBy(Function(b) b.DrawEndX).Select(Function(b) b.DrawEndX & " " & Math.Round(b.DrawEndY, 2)))
+        Assert.All(pattern.GrilleBars, Sub(b) Assert.Equal({20.0F, 0.0F}, {b.DrawStartX, b.DrawStartY}))
     End Sub
 
     <Fact>
     Public Sub ALowerRectangleDividesItsWidthIntoEqualDaylightsBetweenItsVerticalBars()
-        ' A 60 by 30 pane, its lower rectangle pattern three lites wide.
+        ' A 60 by 30 pane, its lower rectangle pattern three lites wide (two spokes, neither upright).
         Dim pane As New Glass With {.DOWidth = 60, .DOHeight = 30, .Width = 60, .Height = 30, .GlassShape = WindowTypes.Rectangle}
         pane.DOSegments.AddLineSegment(0, 0, 0, 30)
         pane.DOSegments.AddLineSegment(0, 30, 60, 30)
         pane.DOSegments.AddLineSegment(60, 30, 60, 0)
         pane.DOSegments.AddLineSegment(60, 0, 0, 0)
-        Dim pattern = RectanglePatternTests.LoadPattern("1315", pane, "Number of Spokes=3", "Number Of Radius Bars=0", "Lower Rectangle Pattern=Yes|No",
+        Dim pattern = RectanglePatternTests.LoadPattern("1315", pane, "Number of Spokes=2", "Number Of Radius Bars=0", "Lower Rectangle Pattern=Yes|No",
                                                         "Spoke Configuration=Spokes", "Hub Type=None", "Standard Hub Type=None", "Radius Bar Type=None",
                                                         "Scallop Configuration=None", "Springline Type=None", "Horizontal Bars=None", "Internal Spacers=No|Yes",
-                                                        "Standard Number of Spokes=3", "Standard Number of Radius Bars=0", "Rectangle Shape Type=None",
+                                                        "Standard Number of Spokes=2", "Standard Number of Radius Bars=0", "Rectangle Shape Type=None",
                                                         "Additional Rectangle Options=None", "Lower Rectangle Specify Type=None", "Grille Config String= ",
                                                         "Number of Spider Lites=0", "Distance To Scallop=0", "Solid Hub Radius=0", "Horizontal Bar Daylight Opening=0",
                                                         "Vertical Bar Daylight Opening=0", "Align Radius Bars with All Verticals=Yes|No")
