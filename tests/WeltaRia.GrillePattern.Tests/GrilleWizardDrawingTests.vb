@@ -74,4 +74,16 @@ Public Class GrilleWizardDrawingTests
         Assert.Equal((0.0, 20.0), bounds(1))
     End Sub
 
+
+    <Fact>
+    Public Sub TheWindowDrawingDrawsARadiusBarAsTheArcItsSegmentSweeps()
+        ' A half circle bar of radius 10: its segment starts at 0 radians and sweeps pi.
+        Dim bar As New GrilleBar
+        bar.GrilleBarSegments.Add(New RadiusSegment(10, 0, 0, 0, CSng(Math.PI)))
+
+        Call New DrawingLibrary With {.PropertyBag = New Hashtable}.RunPKLibraryClassFunction(220, "WindowDrawing", "DrawGrilleBar", bar, Nothing, Nothing)
+
+        Dim arc = DirectCast(DirectCast(bar.oPC.oLayers(0), LayerContainer).oPrimes(0), DrawArc)
+        Assert.Equal((0.0, 180.0), (Math.Round(arc.StartAngle, 3), Math.Round(arc.EndAngle, 3)))
+    End Sub
 End Class

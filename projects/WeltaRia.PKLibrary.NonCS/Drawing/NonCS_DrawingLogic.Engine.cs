@@ -94,7 +94,7 @@ namespace WeltaRia.PKLibrary
         }
 
         /// <summary>
-        /// Draws the bar into its own prime container, on a "Grilles" layer: its outline segments, or
+        /// Draws the bar into its own prime container, on a "Grilles" layer: its outline segments (an arc's in degrees from its start through its sweep), or
         /// the line from its drawn start to its drawn end when it has none.
         /// </summary>
         public virtual void DrawGrilleBar(GrilleBar bar, AGrilleApp app, AGrillePattern pat)
@@ -108,7 +108,7 @@ namespace WeltaRia.PKLibrary
                 if (line != null)
                     layer.AddPrime(new DrawLine(line.StartX, line.StartY, line.EndX, line.EndY, 0, Color.Black));
                 else if (arc != null)
-                    layer.AddPrime(new DrawArc(arc.CenterX, arc.CenterY, arc.Radius, arc.StartAngle, arc.EndAngle, 0, Color.Black));
+                    layer.AddPrime(DrawArc.GenerateFromAbsoluteStartEndAngles(arc.CenterX, arc.CenterY, arc.Radius, (float)(arc.StartAngle * 180 / System.Math.PI), (float)((arc.StartAngle + arc.EndAngle) * 180 / System.Math.PI), false, 0, Color.Black, 0));
             }
             if (layer.oPrimes.Count == 0)
                 layer.AddPrime(new DrawLine(bar.DrawStartX, bar.DrawStartY, bar.DrawEndX, bar.DrawEndY, 0, Color.Black));
