@@ -22,7 +22,8 @@ namespace ZALDETIA.LocalDataAccess
 
         /// <summary>
         /// The user's clients (NameGUID) by name; a manufacturer's are all clients. A client with
-        /// no name reads "No Name"; with DisplayIntegrationID a non-empty integration ID follows it.
+        /// no name reads "No Name"; with DisplayIntegrationID a non-empty integration ID follows it
+        /// (precedes it with PrependClientIDToClientNameInSearch, as 173's server list).
         /// </summary>
         public ArrayList GetClientsForUser(Guid UserID, bool bManufacturer, bool DisplayIntegrationID)
         {
@@ -43,7 +44,8 @@ namespace ZALDETIA.LocalDataAccess
                         string integrationID = reader["IntegrationID"] as string;
                         if (DisplayIntegrationID && !string.IsNullOrEmpty(integrationID))
                         {
-                            client.Name += " - " + integrationID;
+                            client.Name = (m_oAppConfig as ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration)?.PrependClientIDToClientNameInSearch == true
+                                ? integrationID + " - " + client.Name : client.Name + " - " + integrationID;
                         }
                         clients.Add(client);
                     }

@@ -39,6 +39,16 @@ namespace ZALDETIA.LocalDataAccess.Tests
         }
 
         [Fact]
+        public void TheHarnessClientListPutsTheIntegrationIDFirstWhenTheSettingSaysSo()
+        {
+            db.Execute("INSERT INTO Clients (ClientID, ClientName, IntegrationID) VALUES (?, 'Acme', 'AC-1')", Guid.NewGuid());
+            var config = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration { PrependClientIDToClientNameInSearch = true };
+            var access = new clsDataAccess(TormeVex.Brands.BrandDatabaseType.SqlLite, db.DatabaseFile, db.Folder, db.UserID, config, new CacheOptions());
+
+            Assert.Equal(new[] { "AC-1 - Acme" }, access.GetClientsForUser(db.UserID, true, true, TormeVex.ClientFilter.Active).Cast<TormeVex.NameValue.NameGUID>().Select(c => c.Name));
+        }
+
+        [Fact]
         public void TheProjectTreeListsTheQuotesThatAreNeitherDeletedNorAnotherQuotesChild()
         {
             clsDataAccess access = db.Open();
