@@ -6,8 +6,8 @@ namespace WeltaRia.DECGraphic.DecGraphicResources
         private static readonly System.Resources.ResourceManager ResourceManager =
             new System.Resources.ResourceManager("WeltaRia.DECGraphic.DecGraphicResources.Strings", typeof(Strings).Assembly);
 
-        /// <summary>The description a special order line is given.</summary>
-        public const string SpecialDescription = "Special Order";
+        /// <summary>The word put before a special order line's description ("Special " + description, as 240's sync and the session's resource give it).</summary>
+        public const string SpecialDescription = "Special";
 
         public static string CustomAlignmentQuestion { get { return ResourceManager.GetString("CustomAlignmentQuestion"); } }
 
