@@ -85,12 +85,16 @@ namespace WeltaRia
             TipToTipHeight
         }
 
-        /// <summary>The names of the reserved dimensions: the words of the type ("Frame Short Side").</summary>
+        /// <summary>
+        /// The names of the reserved dimensions as 027's drawing updates write them back and 260 names them: the words of
+        /// the type ("Frame Short Side"), a head is its length ("Frame Head Length"), and tip to tip ones are "TipToTip Width".
+        /// </summary>
         public static class ReservedDimensionNames
         {
             public static string ApplyReservedDimensionName(ReservedDimensionTypes DimensionType)
             {
-                return System.Text.RegularExpressions.Regex.Replace(DimensionType.ToString(), "(?<=[a-z])(?=[A-Z])|(?<=To)(?=[A-Z])", " ");
+                string name = System.Text.RegularExpressions.Regex.Replace(DimensionType.ToString(), "(?<=[a-z])(?=[A-Z])", " ").Replace("Tip To Tip Frame", "TipToTip").Replace("Tip To Tip", "TipToTip");
+                return name.EndsWith(" Head") ? name + " Length" : name;
             }
 
             /// <summary>The reserved name for a unit of that shape.</summary>

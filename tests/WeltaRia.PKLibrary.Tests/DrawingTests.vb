@@ -57,4 +57,17 @@ Public Class DrawingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AShapeTakenFromAUnitReadsItsFrameHeadLengthAndAWindowSetsItsTipToTipSize()
+        ' 027's GeneralShapeParametric reads the reserved dimensions by the names its updates write back.
+        Dim unit As New Window
+        DirectCast(unit, AWindow).Dimensions = New DimensionList From {New Dimension With {.BackendName = "Frame Head Length", .Value = 12}}
+        Assert.Equal(12.0, New GeneralShapeParametric(unit).HeadLength)
+
+        Dim windowset As New Windowset
+        windowset.Dimensions = New DimensionList From {New Dimension With {.BackendName = "TipToTip Width", .Value = 40},
+            New Dimension With {.BackendName = "TipToTip Measurement Type", .CurrentAnswer = New Answer With {.BackendName = "Rough Opening"}}}
+        Assert.Equal(40.0, New GeneralShapeParametric(windowset, True).Width)
+    End Sub
+
 End Class
