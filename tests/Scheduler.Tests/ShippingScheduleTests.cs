@@ -83,5 +83,23 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal(new[] { "5001" }, listed.Select(i => ((ZALDETIA.View.WorkOrderViewTag)i.Tag).WorkOrderNumber));
             schedule.Dispose();
         }
+
+        [Fact]
+        public void TheShippingSchedulesRowsKeepTheListsTextColour()
+        {
+            // 287 passes -1, the "no start date column" of the schedules' GetFontColor, as the rows' font colour.
+            System.Data.DataTable rows = ScreenData.Table("WorkOrderNumber");
+            rows.Rows.Add("5001");
+            m_oData.Procedures["GetOrdersWithStatusFiltered"] = rows;
+            Form schedule = (Form)m_oWindow.OpenScreen("Shipping/Shipping Schedule");
+            schedule.Hide();
+            Find<CheckBox>(schedule, "ckxSONumber").Checked = true;
+            Find<TextBox>(schedule, "txtSONumber1").Text = "5000";
+            MessageBoxCloser.Answer(() => typeof(Button).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(Find<Button>(schedule, "buttonSearch"), new object[] { System.EventArgs.Empty }), dialog => DialogResult.OK);
+
+            ListViewItem[] listed = (ListViewItem[])typeof(ShippingScheduleControl).GetField("m_oListViewItemList", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(Find<ShippingScheduleControl>(schedule, "shippingScheduleControl1"));
+            Assert.NotEqual(System.Drawing.Color.White.ToArgb(), listed.Single().ForeColor.ToArgb());
+            schedule.Dispose();
+        }
     }
 }

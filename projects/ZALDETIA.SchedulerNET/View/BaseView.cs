@@ -87,7 +87,8 @@ namespace ZALDETIA.View
 
         /// <summary>One row per item (only the items the filters let through when ApplyFilter),
         /// its first value as text and the others as sub-items, its tag as the row's Tag.
-        /// FontColor is an ARGB colour; 0 keeps the list's own.</summary>
+        /// FontColor is the index of the view's "start date" field (-1 for none), as the schedules'
+        /// GetFontColor finds it; no part gives the colours it stands for, so rows keep the list's own.</summary>
         public ListViewItem[] GenerateToListViewItemCollection(bool ApplyFilter, int FontColor, bool bSortItems)
         {
             if (bSortItems)
@@ -97,7 +98,7 @@ namespace ZALDETIA.View
             {
                 if (ApplyFilter && !DoesViewItemMatchFilter(item))
                     continue;
-                rows.Add(ToListViewItem(item, FontColor));
+                rows.Add(ToListViewItem(item));
             }
             return rows.ToArray();
         }
@@ -112,14 +113,12 @@ namespace ZALDETIA.View
             return new List<ListViewItem>(GenerateToListViewItemCollection(false, FontColor, false));
         }
 
-        private ListViewItem ToListViewItem(ViewItem item, int FontColor)
+        private ListViewItem ToListViewItem(ViewItem item)
         {
             ListViewItem row = new ListViewItem(item.Fields.Count > 0 ? item.Fields[0].Value : string.Empty);
             for (int i = 1; i < item.Fields.Count; i++)
                 row.SubItems.Add(item.Fields[i].Value);
             row.Tag = item.Tag;
-            if (FontColor != 0)
-                row.ForeColor = Color.FromArgb(FontColor);
             if (item.Tag != null)
                 row.Checked = item.Tag.Checked;
             return row;
