@@ -99,10 +99,10 @@ namespace WeltaRia.DECGraphic
             return InfoLink.Visibility == Visibility.Visible && InfoLink.IsMouseOver;
         }
 
-        /// <summary>Shows the image as the tile's background.</summary>
+        /// <summary>Shows the image as the tile's background, under the frame that is drawn pressed.</summary>
         public void SetBackgroundImage(ImageSource image)
         {
-            Frame.Background = new ImageBrush(image) { Stretch = Stretch.Uniform };
+            Background = new ImageBrush(image) { Stretch = Stretch.Uniform };
         }
 
         private void Redraw()
@@ -178,12 +178,12 @@ namespace WeltaRia.DECGraphic
             }
         }
 
-        /// <summary>Adds the icon's mark to the tile (a hard stop: a red frame), with its tool tip.</summary>
+        /// <summary>Adds the icon's mark to the tile (a hard stop: a red caption, as the frame shows selection and focus), with its tool tip.</summary>
         public void AddIcon(ImageTypes imageType, string toolTip)
         {
             if (imageType == ImageTypes.HardStop)
             {
-                Frame.BorderBrush = Brushes.Red;
+                Caption.Foreground = Brushes.Red;
             }
 
             ToolTip = toolTip;
