@@ -105,6 +105,30 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
         }
 
         [Fact]
+        public void EnterInAPropertysFieldAppliesItThereAndLeavesTheDetailsFormOpen()
+        {
+            StandardProperty width = new StandardProperty("Width", "Double", "m_Width", new StaticValue("36", "Double"));
+            AdvancedGraphicalEditPropertyDetailsForm form = new AdvancedGraphicalEditPropertyDetailsForm();
+            form.SourceProperties.Add(new System.Collections.Generic.KeyValuePair<AEDMLElement, AEDMLElement>(width, (AEDMLElement)width.DeepClone()));
+            form.Show();
+            MoleculeRenderControl molecule = Find<MoleculeRenderControl>(form, "oMoleculeRenderControl");
+            Click(molecule, molecule.Atoms.Single().Location);
+            EntryFieldControl id = Find<EntryFieldGroupControl>(form, "oEntryFieldTest").EntryFieldGroups.Single().EntryFields.Single(f => f.ID == "ID");
+            ComboBox value = Find<ComboBox>(id, "cbxValue");
+            value.Focus();
+            value.Text = "Depth";
+
+            // As the message loop hands the key on: the form's dialog keys first, then, if they leave it, 026's KeyDown.
+            Message enter = Message.Create(value.Handle, 0x100, (System.IntPtr)Keys.Enter, System.IntPtr.Zero);
+            if (!value.PreProcessMessage(ref enter))
+                Raise(value, "OnKeyDown", new KeyEventArgs(Keys.Enter));
+
+            Assert.Equal(DialogResult.None, form.DialogResult);
+            Assert.Equal("Depth", ((AProperty)form.SourceProperties.Single().Value).ID);
+            form.Dispose();
+        }
+
+        [Fact]
         public void AConnectionPointsCoordinatesAreReadByTheGeneratedCodeAsEntered()
         {
             System.Globalization.CultureInfo culture = System.Threading.Thread.CurrentThread.CurrentCulture;
