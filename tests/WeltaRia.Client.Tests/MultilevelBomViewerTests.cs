@@ -24,5 +24,20 @@ namespace WeltaRia.Client.Tests
                 Assert.StartsWith("RMA", Assert.Single(shown.Nodes.Cast<TreeNode>()).Text);
             }
         }
+
+        [Fact]
+        public void EnterInTheBomEditorIsTypedIntoTheBomAndPressesNoOk()
+        {
+            // 172's ModifyBom takes the editor's text as the unit's BOM once the dialog answers OK.
+            using (var form = new FormModifyBom(null, "<BOM>"))
+            {
+                form.Show();
+                TextBox bom = form.Controls.OfType<TextBox>().Single();
+                bom.Focus();
+                System.Windows.Forms.Message enter = System.Windows.Forms.Message.Create(bom.Handle, 0x100, (System.IntPtr)Keys.Enter, System.IntPtr.Zero);
+                Assert.False(bom.PreProcessMessage(ref enter));
+                Assert.Equal(DialogResult.None, form.DialogResult);
+            }
+        }
     }
 }

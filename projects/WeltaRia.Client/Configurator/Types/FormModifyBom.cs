@@ -10,7 +10,7 @@ namespace WeltaRia
     /// </summary>
     public class FormModifyBom : Form
     {
-        private readonly TextBox bom = new TextBox { Dock = DockStyle.Fill, Multiline = true, ScrollBars = ScrollBars.Both, WordWrap = false };
+        private readonly TextBox bom = new TextBox { Dock = DockStyle.Fill, Multiline = true, AcceptsReturn = true, ScrollBars = ScrollBars.Both, WordWrap = false };
 
         public FormModifyBom(Icon formIcon, string bomXml)
         {
