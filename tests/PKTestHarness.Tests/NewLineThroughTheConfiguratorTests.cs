@@ -155,6 +155,21 @@ namespace PKTestHarness.Tests
         }
 
         [Fact]
+        public void EnterInTheSpecialOrderDataIsTypedIntoItAndPressesNoOk()
+        {
+            // The harness's unit type item takes the window's text as the line item's extra data once it answers OK.
+            using (var form = new SpecialOrderUnitTypes(null, "<SpecialOrder>"))
+            {
+                form.Show();
+                TextBox data = form.Controls.OfType<TextBox>().Single();
+                data.Focus();
+                Message enter = Message.Create(data.Handle, 0x100, (IntPtr)Keys.Enter, IntPtr.Zero);
+                Assert.False(data.PreProcessMessage(ref enter));
+                Assert.Equal(DialogResult.None, form.DialogResult);
+            }
+        }
+
+        [Fact]
         public void MyBuildOverTheTestVersionSaysItsLocalTestDatabaseIsMissing()
         {
             MakeClientFolderOverABrand();

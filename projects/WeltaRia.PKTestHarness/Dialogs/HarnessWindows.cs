@@ -32,7 +32,7 @@ namespace WeltaRia.PKTestHarness
     /// <summary>A line item's special order data (its extra data text), edited and handed back on OK.</summary>
     public class SpecialOrderUnitTypes : Form
     {
-        private readonly TextBox m_oExtraData = new TextBox { Multiline = true, ScrollBars = ScrollBars.Both, WordWrap = false, Dock = DockStyle.Fill };
+        private readonly TextBox m_oExtraData = new TextBox { Multiline = true, AcceptsReturn = true, ScrollBars = ScrollBars.Both, WordWrap = false, Dock = DockStyle.Fill };
 
         public SpecialOrderUnitTypes(Icon icon, string extraData)
         {
