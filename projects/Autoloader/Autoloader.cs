@@ -132,6 +132,8 @@ namespace ZALDETIA.Autoloader
 
                 AutoloaderStatus status = new AutoloaderStatus(oAutoloaderLib.BrandingConfiguration, RootDirectory + @"\Images");
                 m_oALThreadHelper = new AutoloaderStatusThreadHelper(status);
+                // The overall bar steps once a file (GetApplicationFiles): its range is the files' count.
+                status.SetupTotalProgressBarByDelegateOnly(0, alFiles.Count, 1);
                 // The window runs modal on its own thread (its UICreated flag), so that it paints and
                 // answers Cancel while this one downloads; the download's result closes it.
                 Thread uiThread = null;
@@ -378,6 +380,7 @@ namespace ZALDETIA.Autoloader
                     Directory.CreateDirectory(Path.GetDirectoryName(TempDirectory + file.FileName));
                 // The progress counts the PK's files, one step each, as 005's downloads set it up for theirs.
                 InitializeProgressBar(pkFiles.Count, 1, false, threadHelper);
+                RunDelegateOnThreadedUI(threadHelper.oThreadedUI, new AutoloaderStatus.SetupTotalProgressBarDelegate(threadHelper.oTStatus.SetupTotalProgressBarByDelegateOnly), 0, pkFiles.Count, 1);
                 if (!GetPKFilesNew(threadHelper, true, pkFiles, brands, missingBrands, null) || !oAutoloaderLib.UpdateLocalBrandVersions(brands)
                     || !oAutoloaderLib.UpdateLocalDatabaseNewPKVersion(versionID, ConfiguratorVersion, clientVersion, PKVersion, manifestVersion, requiresConfigUpdate, percentage, parentLevel, createdDate))
                     return false;

@@ -360,6 +360,22 @@ namespace ZALDETIA.Autoloader.Tests
             Assert.False(Status().Visible);
         }
 
+        private T StatusControl<T>(string name)
+        {
+            return (T)typeof(AutoloaderStatus).GetField(name, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(Status());
+        }
+
+        [Fact]
+        public void Run_WithAFileToUpdate_EndsItsOverallProgressFull()
+        {
+            // The overall bar counts the files, one step each: the one file fills it.
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            Run("secret", "new content", true, 1);
+            System.Windows.Forms.ProgressBar overall = StatusControl<System.Windows.Forms.ProgressBar>("pbrTotalFile");
+            Assert.Equal(1, overall.Maximum);
+            Assert.Equal(1, overall.Value);
+        }
+
         [Fact]
         public void Run_CanceledFromItsStatusWindow_StopsTheDownload()
         {
