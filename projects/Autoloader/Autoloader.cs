@@ -22,7 +22,7 @@ namespace ZALDETIA.Autoloader
         private static readonly string AUTOLOADER_DISABLED_MESSAGE = Strings.AutoloaderDisabledMessage;
 
         private readonly AutoloaderLib.AutoloaderLib oAutoloaderLib;
-        private readonly clsDownloadInfo m_oDownloadInfo = new clsDownloadInfo();
+        private clsDownloadInfo m_oDownloadInfo = new clsDownloadInfo();
         private readonly List<string> m_alPreviousTempDirectories = new List<string>();
         private readonly AutoloaderPerformanceDataContainer m_oAutoloaderPerformanceDataContainer = new AutoloaderPerformanceDataContainer();
         private readonly FileStructList alFiles = new FileStructList();
@@ -179,9 +179,12 @@ namespace ZALDETIA.Autoloader
             return threadedUI.InvokeRequired ? threadedUI.Invoke(method, args) : method.DynamicInvoke(args);
         }
 
+        /// <summary>Sets the bar up for a download's chunks (or files): its counts, percent and time left begin again, from the last rate.</summary>
         private void InitializeProgressBar(int totalChunks, int step, bool startTimer, AutoloaderStatusThreadHelper threadHelper)
         {
-            m_oDownloadInfo.Initialize(totalChunks, 0, 0, m_oDownloadInfo.CurrentAvgTransferRate);
+            float lastRate = m_oDownloadInfo.CurrentAvgTransferRate;
+            m_oDownloadInfo = new clsDownloadInfo();
+            m_oDownloadInfo.Initialize(totalChunks, 0, 0, lastRate);
             RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetupSetupProgressBar, 0, totalChunks, step);
             if (startTimer)
                 m_oDownloadInfo.StartTimer();

@@ -377,6 +377,19 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         [Fact]
+        public void Run_WithAFileAndANewPK_EndsThePKsDownloadWithNoTimeLeft()
+        {
+            // The time left and percent shown for the PK count its own file, not the file's chunk downloaded before it: none left,
+            // and the nine tenths that clsDownloadInfo gives the chunks.
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            ServeConfigurator();
+            WriteZip(Path.Combine(m_sData, "Braberen", "Configurators", "DR", "pk12", "pk12.zip"), "ParadigmPlus.db3", "main");
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1, new string[0]));
+            Assert.Equal("0 sec", StatusControl<System.Windows.Forms.Label>("lblTimeLeft").Text);
+            Assert.Equal("90", StatusControl<System.Windows.Forms.Label>("lblPctCompleted").Text);
+        }
+
+        [Fact]
         public void Run_CanceledFromItsStatusWindow_StopsTheDownload()
         {
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
