@@ -251,6 +251,10 @@ namespace ZALDETIA.Autoloader
                     m_oDownloadInfo.StopTimer(data.Length / 1024d);
                     m_oDownloadInfo.AddToTotalFilesKB(fileInCache, data.Length / 1024d);
                     RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDUpdateProgressBar);
+                    // The figures each timed chunk shows, as 005's chunked downloads show them.
+                    RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetPercentCompleted, m_oDownloadInfo.PercentCompleted.ToString());
+                    RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetEstTimeLeft, m_oDownloadInfo.EstTimeLeft);
+                    RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetTransferRate, m_oDownloadInfo.CurrentAvgTransferRate.ToString("f2"));
                 }
             }
             return true;

@@ -377,6 +377,15 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         [Fact]
+        public void Run_WithAFileToUpdate_ShowsThePercentageOfItsChunks()
+        {
+            // One chunk downloaded: the nine tenths that clsDownloadInfo gives the chunks.
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            Run("secret", "new content", true, 1);
+            Assert.Equal("90", StatusControl<System.Windows.Forms.Label>("lblPctCompleted").Text);
+        }
+
+        [Fact]
         public void Run_WithAFileAndANewPK_EndsThePKsDownloadWithNoTimeLeft()
         {
             // The time left and percent shown for the PK count its own file, not the file's chunk downloaded before it: none left,
