@@ -22,7 +22,7 @@ namespace ZALDETIA.Autoloader
         private static readonly string AUTOLOADER_DISABLED_MESSAGE = Strings.AutoloaderDisabledMessage;
 
         private readonly AutoloaderLib.AutoloaderLib oAutoloaderLib;
-        private readonly clsDownloadInfo m_oDownloadInfo = new clsDownloadInfo();
+        private clsDownloadInfo m_oDownloadInfo = new clsDownloadInfo();
         private readonly List<string> m_alPreviousTempDirectories = new List<string>();
         private readonly AutoloaderPerformanceDataContainer m_oAutoloaderPerformanceDataContainer = new AutoloaderPerformanceDataContainer();
         private readonly FileStructList alFiles = new FileStructList();
@@ -132,6 +132,8 @@ namespace ZALDETIA.Autoloader
 
                 AutoloaderStatus status = new AutoloaderStatus(oAutoloaderLib.BrandingConfiguration, RootDirectory + @"\Images");
                 m_oALThreadHelper = new AutoloaderStatusThreadHelper(status);
+                // The overall bar steps once a file (GetApplicationFiles): its range is the files' count.
+                status.SetupTotalProgressBarByDelegateOnly(0, alFiles.Count, 1);
                 // The window runs modal on its own thread (its UICreated flag), so that it paints and
                 // answers Cancel while this one downloads; the download's result closes it.
                 Thread uiThread = null;
@@ -177,9 +179,12 @@ namespace ZALDETIA.Autoloader
             return threadedUI.InvokeRequired ? threadedUI.Invoke(method, args) : method.DynamicInvoke(args);
         }
 
+        /// <summary>Sets the bar up for a download's chunks (or files): its counts, percent and time left begin again, from the last rate.</summary>
         private void InitializeProgressBar(int totalChunks, int step, bool startTimer, AutoloaderStatusThreadHelper threadHelper)
         {
-            m_oDownloadInfo.Initialize(totalChunks, 0, 0, m_oDownloadInfo.CurrentAvgTransferRate);
+            float lastRate = m_oDownloadInfo.CurrentAvgTransferRate;
+            m_oDownloadInfo = new clsDownloadInfo();
+            m_oDownloadInfo.Initialize(totalChunks, 0, 0, lastRate);
             RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetupSetupProgressBar, 0, totalChunks, step);
             if (startTimer)
                 m_oDownloadInfo.StartTimer();
@@ -246,6 +251,10 @@ namespace ZALDETIA.Autoloader
                     m_oDownloadInfo.StopTimer(data.Length / 1024d);
                     m_oDownloadInfo.AddToTotalFilesKB(fileInCache, data.Length / 1024d);
                     RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDUpdateProgressBar);
+                    // The figures each timed chunk shows, as 005's chunked downloads show them.
+                    RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetPercentCompleted, m_oDownloadInfo.PercentCompleted.ToString());
+                    RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetEstTimeLeft, m_oDownloadInfo.EstTimeLeft);
+                    RunDelegateOnThreadedUI(threadHelper.oThreadedUI, threadHelper.oDSetTransferRate, m_oDownloadInfo.CurrentAvgTransferRate.ToString("f2"));
                 }
             }
             return true;
@@ -378,6 +387,7 @@ namespace ZALDETIA.Autoloader
                     Directory.CreateDirectory(Path.GetDirectoryName(TempDirectory + file.FileName));
                 // The progress counts the PK's files, one step each, as 005's downloads set it up for theirs.
                 InitializeProgressBar(pkFiles.Count, 1, false, threadHelper);
+                RunDelegateOnThreadedUI(threadHelper.oThreadedUI, new AutoloaderStatus.SetupTotalProgressBarDelegate(threadHelper.oTStatus.SetupTotalProgressBarByDelegateOnly), 0, pkFiles.Count, 1);
                 if (!GetPKFilesNew(threadHelper, true, pkFiles, brands, missingBrands, null) || !oAutoloaderLib.UpdateLocalBrandVersions(brands)
                     || !oAutoloaderLib.UpdateLocalDatabaseNewPKVersion(versionID, ConfiguratorVersion, clientVersion, PKVersion, manifestVersion, requiresConfigUpdate, percentage, parentLevel, createdDate))
                     return false;

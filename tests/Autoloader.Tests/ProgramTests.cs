@@ -360,6 +360,44 @@ namespace ZALDETIA.Autoloader.Tests
             Assert.False(Status().Visible);
         }
 
+        private T StatusControl<T>(string name)
+        {
+            return (T)typeof(AutoloaderStatus).GetField(name, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(Status());
+        }
+
+        [Fact]
+        public void Run_WithAFileToUpdate_EndsItsOverallProgressFull()
+        {
+            // The overall bar counts the files, one step each: the one file fills it.
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            Run("secret", "new content", true, 1);
+            System.Windows.Forms.ProgressBar overall = StatusControl<System.Windows.Forms.ProgressBar>("pbrTotalFile");
+            Assert.Equal(1, overall.Maximum);
+            Assert.Equal(1, overall.Value);
+        }
+
+        [Fact]
+        public void Run_WithAFileToUpdate_ShowsThePercentageOfItsChunks()
+        {
+            // One chunk downloaded: the nine tenths that clsDownloadInfo gives the chunks.
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            Run("secret", "new content", true, 1);
+            Assert.Equal("90", StatusControl<System.Windows.Forms.Label>("lblPctCompleted").Text);
+        }
+
+        [Fact]
+        public void Run_WithAFileAndANewPK_EndsThePKsDownloadWithNoTimeLeft()
+        {
+            // The time left and percent shown for the PK count its own file, not the file's chunk downloaded before it: none left,
+            // and the nine tenths that clsDownloadInfo gives the chunks.
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            ServeConfigurator();
+            WriteZip(Path.Combine(m_sData, "Braberen", "Configurators", "DR", "pk12", "pk12.zip"), "ParadigmPlus.db3", "main");
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "new content", true, 1, new string[0]));
+            Assert.Equal("0 sec", StatusControl<System.Windows.Forms.Label>("lblTimeLeft").Text);
+            Assert.Equal("90", StatusControl<System.Windows.Forms.Label>("lblPctCompleted").Text);
+        }
+
         [Fact]
         public void Run_CanceledFromItsStatusWindow_StopsTheDownload()
         {
