@@ -96,6 +96,8 @@ namespace WeltaRia.BusinessLogic.Tests
             mull.LeftWindows.Add(left);
             mull.RightWindows.Add(right);
             group.mulls.Add(mull);
+            group.WindowSets[0].RightMulls.Add(mull);
+            group.WindowSets[1].LeftMulls.Add(mull);
 
             Assert.True(BusinessLogicDEC.CanDeleteWindowset(group, group.WindowSets[1], out var message));
             Assert.Null(message);
@@ -103,6 +105,7 @@ namespace WeltaRia.BusinessLogic.Tests
 
             Assert.Single(group.WindowSets);
             Assert.Empty(group.mulls);
+            Assert.Empty(group.WindowSets[0].RightMulls);
             Assert.False(BusinessLogicDEC.CanDeleteWindowset(group, group.WindowSets[0], out message));
             Assert.Equal(Resources.Strings.CannotDeleteTheOnlyUnit, message);
         }

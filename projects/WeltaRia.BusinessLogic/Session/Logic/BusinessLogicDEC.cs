@@ -85,12 +85,18 @@ namespace WeltaRia.BusinessLogic
             return selectedWindowset != null;
         }
 
-        /// <summary>A unit is removed from its group with the mulls that joined it to the others.</summary>
+        /// <summary>A unit is removed from its group with the mulls that joined it to the others, which leave the other units' sides too.</summary>
         public static void DeleteUnit(AWindowGroup windowGroup, AWindowset unit)
         {
             windowGroup.WindowSets.Remove(unit);
-            windowGroup.mulls.RemoveAll(m => m.LeftWindows.Cast<AWindow>().Any(w => w.ParentWindowset == unit)
-                                             || m.RightWindows.Cast<AWindow>().Any(w => w.ParentWindowset == unit));
+            var removed = windowGroup.mulls.FindAll(m => m.LeftWindows.Cast<AWindow>().Any(w => w.ParentWindowset == unit)
+                                                      || m.RightWindows.Cast<AWindow>().Any(w => w.ParentWindowset == unit));
+            windowGroup.mulls.RemoveAll(removed.Contains);
+            foreach (AWindowset windowset in windowGroup.WindowSets)
+            {
+                windowset.LeftMulls.RemoveAll(removed.Contains);
+                windowset.RightMulls.RemoveAll(removed.Contains);
+            }
         }
 
         /// <summary>A unit may be deleted while another stays in the group; else the message says why not.</summary>
