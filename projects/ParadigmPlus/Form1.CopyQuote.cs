@@ -125,10 +125,10 @@ namespace WeltaRia.ClientApplication
             return QuoteHelper.SaveChildQuote(parentQuote, childQuote, AppObject, oSQO, m_oProgrammingPoints);
         }
 
-        /// <summary>Saves the quote and sends it to the server (the quote service's upload); false, with the reason shown, when it is refused.</summary>
+        /// <summary>Saves the quote (a line it no longer holds is deleted, as 044's save after a line's delete) and sends it to the server (the quote service's upload); false, with the reason shown, when it is refused.</summary>
         private bool SendQuote(clsQuotation quote)
         {
-            if (!oSQO.SaveQuote(quote, true, false))
+            if (!oSQO.SaveQuote(quote, true, true))
                 return false;
             using (WeltaRia.ZALDETIAMessageManager.UploadQuoteThread oUpload = new WeltaRia.ZALDETIAMessageManager.UploadQuoteThread(AppObject, m_oProgrammingPoints))
             {

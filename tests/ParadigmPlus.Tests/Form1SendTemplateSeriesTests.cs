@@ -24,10 +24,13 @@ namespace ParadigmPlus.Tests
         {
             clsQuotation oQuote = SaveQuoteWithLines("Windows");
             oQuote.QuotationName = "Windows, sent";
+            // A line deleted before the send stays deleted, as 044's delete and save of a line keep it.
+            oQuote.DeleteLineItemMaster(oQuote.LineItemMasters[0]);
             var oArgs = new SendQuoteFromCustomRegionEventArgs { Options = new BaseQuoteProgrammingPointParams(m_oAppObject, oQuote) };
             m_oProgrammingPoints.GetCustomUIFrameworkInstance().GlobalEventAggregator.GetEvent<SendQuoteFromCustomRegionEvent>().Publish(oArgs);
             Assert.True(oArgs.WasSendSuccessful);
             Assert.Equal("Windows, sent", LoadLocal(oQuote.QuotationID).QuotationName);
+            Assert.Equal(new[] { "Casement" }, LoadLocal(oQuote.QuotationID).LineItemMasters.Select(l => l.Description));
             Assert.Equal(LocalQuoteDirtyBit.ZALDETIASync, m_oAppObject.LocalDataAccess.GetQuoteDirtyBit(oQuote.QuotationID));
         }
 
