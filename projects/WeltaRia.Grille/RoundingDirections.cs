@@ -26,6 +26,8 @@ namespace WeltaRia
         ToNearest,
         Up_On_5,
         updown0,
-        UpOrDown
+        UpOrDown,
+        /// <summary>No rounding: a pricing variable's rounding the editor leaves unset (its RoundingDirectionsApplication.None).</summary>
+        None
     }
 }

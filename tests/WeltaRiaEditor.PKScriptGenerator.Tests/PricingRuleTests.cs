@@ -59,6 +59,28 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.Equal("25", Priced(Loaded(script, "PK135Category"), "White"));
         }
 
+        [Fact]
+        public void AnAreaPricingVariableRoundsTheSizesBeforeAndTheAreaAfterAsItsRoundingSays()
+        {
+            var area = new CustomCalculation { ID = 1, Name = "Area", Variable = CustomCalculationVariables.Area, Dimension = CustomCalculationDimensions.Unit,
+                PreRoundingDirection = RoundingDirectionsApplication.Up, PreRoundingPrecision = 1, PostRoundingDirection = RoundingDirectionsApplication.Nearest, PostRoundingPrecision = 10 };
+            string script = Generated(new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = AreaLabor, Action = SRActions.Set, ValuePricingVariable = area });
+
+            // 35 1/2 by 47 1/4 rounded up to 36 by 48 is 1728, and to the nearest 10 is 1730.
+            Assert.Equal("1730", Priced(Loaded(script, "PK135Area"), "White", false, 35.5f, 47.25f));
+        }
+
+        [Fact]
+        public void AnAreaPricingVariableWithoutRoundingPricesTheSizesAsTheyAre()
+        {
+            var area = new CustomCalculation { ID = 1, Name = "Area", Variable = CustomCalculationVariables.Area, Dimension = CustomCalculationDimensions.Unit };
+            string script = Generated(new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = AreaLabor, Action = SRActions.Set, ValuePricingVariable = area });
+
+            Assert.Equal("1677.375", Priced(Loaded(script, "PK135AreaUnrounded"), "White", false, 35.5f, 47.25f));
+        }
+
+        private static PriceMod AreaLabor => new PriceMod { ID = 1, Name = "Labor", Type = PriceModTypes.Unit, MaxValue = 100000, Temporary = false };
+
         /// <summary>The pricing entry (PK library 135) the generator writes for the rule 'white direct set' with that action.</summary>
         private static string Generated(PricingRuleAction action, params PriceMod[] otherMods) => Generated(action, "3.5.1020.0", otherMods);
 
@@ -71,7 +93,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             data.Support.PriceMods.Add(action.TargetPriceMod);
             data.Support.PriceMods.AddRange(otherMods);
             data.Rules[SimpleRuleTypes.Pricing] = new RuleDefinitionList { rule };
-            data.Scripts[135] = "Imports WeltaRia.PKLibrary\nPublic Class Pricing\n    Inherits NonCS_Pricing\nEnd Class\n";
+            data.Scripts[135] = "Imports WeltaRia.PKLibrary\nImports WeltaRia.Data\nPublic Class Pricing\n    Inherits NonCS_Pricing\nEnd Class\n";
             var messages = new List<string>();
             var generator = new ScriptGenerator(new GenerateScriptOptions { GenerateAllPricing = true }, (WeltaRiaEditor.Data.IEditorDataAccess)data.GetTransparentProxy());
             generator.StatusMessage += (caller, args) => messages.Add(args.Message);
@@ -91,10 +113,12 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         /// <summary>The Labor modifier the pricing gives a common holding one unit of that color, in price book 1; null when it gives none.</summary>
-        private static string Priced(WeltaRia.PKLibrary.NonCS_Pricing pricing, string color, bool inAWindowset = false)
+        private static string Priced(WeltaRia.PKLibrary.NonCS_Pricing pricing, string color, bool inAWindowset = false, float width = 0, float height = 0)
         {
             var common = new VSACommon { LibraryObject = new VSALibrary { Quote = new TormeVex.Quotation.clsQuotation { PriceBook = 1 } } };
             var unit = (AWindow)typeof(ScriptGeneratorTests).GetMethod("Unit", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { color });
+            unit.Width = width;
+            unit.Height = height;
             common.Windows.Add(unit);
             if (inAWindowset)
             {

@@ -317,13 +317,25 @@ Public MustInherit Class NonCS_Pricing
 
     ''' <summary>
     ''' The area of the glass in the dimension set, or of the unit when no glass is given, in square
-    ''' inches (its width by its height, as DimensionalLookup reads them); the four values some rules pass
-    ''' after the dimension set are named by nothing and not read.
+    ''' inches (its width by its height, as DimensionalLookup reads them), rounded as the editor's pricing
+    ''' variable writes its rounding: each size first to the pre-rounding precision in the pre-rounding
+    ''' direction, the area then to the post-rounding precision in the post-rounding direction; a precision
+    ''' of 0 or the direction None rounds nothing.
     ''' </summary>
-    Protected Function CalculateArea(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, ByVal ParamArray Adjustments() As Single) As Single
-        If SourceGlass IsNot Nothing Then Return SourceGlass.Width * SourceGlass.Height
-        If SourceUnit IsNot Nothing Then Return SourceUnit.Width * SourceUnit.Height
-        Return 0
+    Protected Function CalculateArea(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, Optional ByVal PrePrecision As Single = 0, Optional ByVal PreDirection As RoundingDirections = RoundingDirections.None, Optional ByVal PostPrecision As Single = 0, Optional ByVal PostDirection As RoundingDirections = RoundingDirections.None) As Single
+        Dim fWidth, fHeight As Single
+        If SourceGlass IsNot Nothing Then
+            fWidth = SourceGlass.Width : fHeight = SourceGlass.Height
+        ElseIf SourceUnit IsNot Nothing Then
+            fWidth = SourceUnit.Width : fHeight = SourceUnit.Height
+        End If
+        Return RoundedBy(RoundedBy(fWidth, PrePrecision, PreDirection) * RoundedBy(fHeight, PrePrecision, PreDirection), PostPrecision, PostDirection)
+    End Function
+
+    ''' <summary>The value rounded to the precision in the direction (Round); a precision of 0 or the direction None leaves it.</summary>
+    Private Shared Function RoundedBy(ByVal Value As Single, ByVal Precision As Single, ByVal Direction As RoundingDirections) As Single
+        If Precision <= 0 OrElse Direction = RoundingDirections.None Then Return Value
+        Return CSng(Round(Value, Precision, Direction))
     End Function
 
     ''' <summary>
