@@ -1,4 +1,3 @@
-using System.Globalization;
 using System.Text;
 
 namespace WeltaRiaEditor.PKScriptGenerator
@@ -44,7 +43,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 sb.AppendLine(m_sIndent + "fTmpWidth = " + oVar.FullVariableName);
             else
                 sb.AppendLine(m_sIndent + "tmpCondition = " + oVar.FullVariableName + " " + GetConditionTypeCharacter(rule.ConditionTypes.CustomCalculationCondition) + " "
-                    + (rule.CustomCalculationValue ?? 0F).ToString(CultureInfo.InvariantCulture) + "F");
+                    + FloatConstant(rule.CustomCalculationValue ?? 0F));
 
             if (bChained)
             {

@@ -52,6 +52,17 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         [Fact]
+        public void ACustomCalculationRuleComparesWithItsWholeValue()
+        {
+            var rule = Call<RuleDefinition>("HideColonialWhereWhite");
+            rule.ConditionInformation.CustomCalculation = new CustomCalculation { ID = 1, Name = "Glass Width" };
+            rule.ConditionInformation.CustomCalculationValue = 100.015625f;
+            rule.ConditionInformation.ConditionTypes.CustomCalculationCondition = ConditionTypes.Equal;
+
+            Assert.Contains(" = 100.015625F", Call<string>("WindowFilterScript", rule));
+        }
+
+        [Fact]
         public void ANonRectanglePolygonRuleDoesNotHoldOnARectangle()
         {
             var rule = Call<RuleDefinition>("HideColonialWhereWhite");
