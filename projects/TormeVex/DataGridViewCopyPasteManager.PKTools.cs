@@ -24,9 +24,9 @@ namespace TormeVex
         }
 
         /// <summary>
-        /// Pastes the clipboard's lines from the current cell, a line a row and a tab a column:
-        /// inserted as new rows before the current row, or over the rows from it, rows added as
-        /// needed. Read-only cells and columns past the last are skipped.
+        /// Pastes the clipboard's lines from the current cell, a line a row and a tab a shown column
+        /// (as the copy leaves hidden columns out): inserted as new rows before the current row, or
+        /// over the rows from it, rows added as needed. Read-only cells and columns past the last are skipped.
         /// </summary>
         public void PasteClipboard(DataGridView grid, bool insertRows)
         {
@@ -37,15 +37,17 @@ namespace TormeVex
             string[] lines = text.TrimEnd('\r', '\n').Split(new[] { "\r\n", "\n" }, StringSplitOptions.None);
             DataGridViewCell start = grid.CurrentCell ?? grid[0, 0 < grid.Rows.Count ? 0 : grid.Rows.Add()];
             int rowIndex = start.RowIndex;
+            DataGridViewColumn[] columns = grid.Columns.Cast<DataGridViewColumn>()
+                .Where(c => c.Visible && c.DisplayIndex >= start.OwningColumn.DisplayIndex).OrderBy(c => c.DisplayIndex).ToArray();
             foreach (string line in lines)
             {
                 if (insertRows || rowIndex >= grid.Rows.Count || grid.Rows[rowIndex].IsNewRow)
                     grid.Rows.Insert(Math.Min(rowIndex, grid.NewRowIndex < 0 ? grid.Rows.Count : grid.NewRowIndex), 1);
 
                 string[] values = line.Split('\t');
-                for (int i = 0; i < values.Length && start.ColumnIndex + i < grid.Columns.Count; i++)
+                for (int i = 0; i < values.Length && i < columns.Length; i++)
                 {
-                    DataGridViewCell cell = grid[start.ColumnIndex + i, rowIndex];
+                    DataGridViewCell cell = grid[columns[i].Index, rowIndex];
                     if (cell.ReadOnly)
                         continue;
 

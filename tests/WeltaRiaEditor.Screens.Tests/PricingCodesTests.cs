@@ -1,0 +1,59 @@
+using System;
+using System.Data;
+using System.Linq;
+using System.Windows.Forms;
+using WeltaRia;
+using Xunit;
+
+namespace WeltaRiaEditor.Screens.Tests
+{
+    public class PricingCodesTests
+    {
+        // A Model table in the Simple format shows its price code, two attributes and the price; the
+        // grid's other columns stand hidden between them.
+        private static PricingCodes ModelTable(params object[][] rows)
+        {
+            var records = new DataTable();
+            foreach (string column in new[] { "pricecode", "code", "attr1", "attr2", "attr3", "width", "height", "attrvalue", "price", "flddesc", "EffectiveDate", "PriceBook", "BizSegment", "ProdGroupID" })
+                records.Columns.Add(column);
+            foreach (object[] row in rows)
+                records.Rows.Add(row);
+            var dataAccess = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetAttributeRecords"] = records;
+            return new PricingCodes(WeltaRiaEditor.Tests.EditorMemory.Editor(dataAccess), PricingType.Model,
+                new AttributesGroup { GroupType = PricingType.Model, AttributeFormat = AttributesTableFormat.Simple });
+        }
+
+        private static DataGridView Grid(Form form)
+        {
+            return (DataGridView)form.Controls.Find("dataGridAttributeRecords", true)[0];
+        }
+
+        private static void Click(Form form, string button)
+        {
+            ((ToolStrip)form.Controls.Find("toolStripAttributes", true)[0]).Items[button].PerformClick();
+        }
+
+        private static string[] Shown(DataGridView grid, int row)
+        {
+            return grid.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible).OrderBy(c => c.DisplayIndex)
+                .Select(c => Convert.ToString(grid[c.Index, row].Value)).ToArray();
+        }
+
+        [Fact]
+        public void TextPastedFromASpreadsheetFillsTheShownColumnsFromTheCurrentCell()
+        {
+            using (var form = ModelTable(new object[] { "PC1", null, "RED", "TALL" }))
+            {
+                form.Show();
+                DataGridView grid = Grid(form);
+                grid.CurrentCell = grid[grid.Columns["colPricecode"].Index, 0];
+                Clipboard.SetText("PC2\tBLUE\tSHORT\t12\r\n");
+
+                Click(form, "toolStripButtonPaste");
+
+                Assert.Equal(new[] { "PC2", "BLUE", "SHORT", "12" }, Shown(grid, 0));
+            }
+        }
+    }
+}
