@@ -17,10 +17,16 @@ namespace TormeVex
         /// </summary>
         public string ColumnNameWithUnlimitedDropdown { get; set; }
 
+        /// <summary>
+        /// Copies the selected cells without header text, which the paste would take for a value;
+        /// with nothing selected the clipboard is left as it is.
+        /// </summary>
         public static void CopySelectedToClipboard(DataGridView grid)
         {
-            if (grid.GetCellCount(DataGridViewElementStates.Selected) > 0)
-                Clipboard.SetDataObject(grid.GetClipboardContent());
+            grid.ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableWithoutHeaderText;
+            DataObject data = grid.GetClipboardContent();
+            if (data != null)
+                Clipboard.SetDataObject(data);
         }
 
         /// <summary>

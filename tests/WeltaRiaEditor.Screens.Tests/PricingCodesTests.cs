@@ -55,5 +55,23 @@ namespace WeltaRiaEditor.Screens.Tests
                 Assert.Equal(new[] { "PC2", "BLUE", "SHORT", "12" }, Shown(grid, 0));
             }
         }
+
+        [Fact]
+        public void ARowSelectedByItsHeaderIsCopiedWithoutTheHeader()
+        {
+            using (var form = ModelTable(new object[] { "PC1", null, "RED", "TALL" }))
+            {
+                form.Show();
+                DataGridView grid = Grid(form);
+                grid.ClearSelection();
+                grid.Rows[0].Selected = true;
+                Clipboard.SetText("before");
+
+                Click(form, "toolStripButtonCopy");
+
+                // The copy's first value is the row's price code, where a paste from the current cell puts it.
+                Assert.Equal("PC1", Clipboard.GetText().Split('\t')[0]);
+            }
+        }
     }
 }
