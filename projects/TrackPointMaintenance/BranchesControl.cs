@@ -15,7 +15,7 @@ namespace TrackPointMaintenance
         public event AddItemLocationsHandler AddItemLocations;
 
         private DataSet m_dsTrackPoint;
-        private readonly DataGridView dgvBranches = new DataGridView { Dock = DockStyle.Fill };
+        private readonly DataGridView dgvBranches = new DataGridView { Dock = DockStyle.Fill, ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableWithoutHeaderText };
         private readonly ToolStrip tsBranches = new ToolStrip();
 
         public BranchesControl()

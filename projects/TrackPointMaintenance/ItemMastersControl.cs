@@ -16,7 +16,7 @@ namespace TrackPointMaintenance
         private BindingSource m_bsItemMasters;
         private InventoryChangeList m_oChanges = new InventoryChangeList();
         private string m_sValueBeforeEdit;
-        private readonly DataGridView dgvItemMasters = new DataGridView { Dock = DockStyle.Fill, AllowUserToAddRows = true };
+        private readonly DataGridView dgvItemMasters = new DataGridView { Dock = DockStyle.Fill, AllowUserToAddRows = true, ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableWithoutHeaderText };
         private readonly ToolStrip tsItemMasters = new ToolStrip();
 
         public ItemMastersControl()

@@ -217,6 +217,30 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void AnItemMasterRowCopiedByItsHeaderPastesOverAnotherRowColumnForColumn()
+        {
+            DataSet ds = TrackPointData();
+            using (Form form = new Form())
+            using (ItemMastersControl items = new ItemMastersControl { Dock = DockStyle.Fill })
+            {
+                form.Controls.Add(items);
+                items.Initialize(ds, null, null);
+                form.Show();
+                DataGridView grid = items.Controls.OfType<DataGridView>().Single();
+                ToolStripItemCollection buttons = items.Controls.OfType<ToolStrip>().Single().Items;
+                grid.ClearSelection();
+                grid.Rows[0].Selected = true;
+                buttons.Cast<ToolStripItem>().Single(b => b.Text == "Copy").PerformClick();
+                grid.ClearSelection();
+                grid.Rows[1].Selected = true;
+
+                Assert.Null(MessageBoxCloser.Run(buttons.Cast<ToolStripItem>().Single(b => b.Text == "Paste").PerformClick));
+
+                Assert.Equal(new object[] { 1, "DOOR-1", "Door", 0, 0 }, ds.Tables["ItemMasters"].Rows[1].ItemArray);
+            }
+        }
+
+        [Fact]
         public void APartTakesItsResellAndCutLengthUnitsFromItsItemMaster()
         {
             DataSet ds = TrackPointData();
