@@ -28,6 +28,29 @@ namespace WeltaRia.Client.Tests
         }
 
         [Fact]
+        public void TheHarnessQAMatrixRunWritesEachListedWindowSetAsACsvLineOfItsIDAndName()
+        {
+            string file = Path.Combine(Path.GetTempPath(), "qamatrix" + Guid.NewGuid().ToString("N") + ".csv");
+            try
+            {
+                using (FormQAMatrix form = new FormQAMatrix(null, new clsUser(), default(ConfiguratorStruct), 0, null, true))
+                {
+                    System.Windows.Forms.ListView list = (System.Windows.Forms.ListView)form.Controls.Find("listWSID", true)[0];
+                    list.Items.Add(new System.Windows.Forms.ListViewItem(new[] { "12", "Casement" }));
+                    list.Items.Add(new System.Windows.Forms.ListViewItem(new[] { "14", "Slider, 2 Lite" }));
+
+                    form.Run(true, true, file, true);
+                }
+
+                Assert.Equal(new[] { "12,Casement", "14,\"Slider, 2 Lite\"" }, File.ReadAllLines(file));
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
+
+        [Fact]
         public void UserHandedToTheConfiguratorAsTextLoadsBack()
         {
             clsUser user = new clsUser { UserID = Guid.NewGuid(), UserName = "tester", Manufacturer = false };

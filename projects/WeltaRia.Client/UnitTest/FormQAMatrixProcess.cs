@@ -10,7 +10,7 @@ namespace ZALDETIA.GeneralUI.FormQAMatrix
 {
     /// <summary>
     /// The QA matrix run of 292's FormQAMatrix, which no part holds: shown, it writes the chosen window sets to the output
-    /// file, a line each (its ID, when asked, and its name, tab-separated), and closes when the run completes on its own.
+    /// CSV file 292 asks for, a line each (its ID, when asked, and its name, comma-separated, a name holding a comma or quote quoted), and closes when the run completes on its own.
     /// Nothing in the tree shows the layout of a window set's questions and answers in the matrix, so none are written.
     /// </summary>
     public class FormQAMatrixProcess : Form
@@ -43,7 +43,7 @@ namespace ZALDETIA.GeneralUI.FormQAMatrix
         {
             using (StreamWriter writer = new StreamWriter(m_sFile))
                 foreach (WindowSetData windowSet in m_oWindowSets)
-                    writer.WriteLine(m_bIncludeIDs ? windowSet.WSID + "\t" + windowSet.Name : windowSet.Name);
+                    writer.WriteLine((m_bIncludeIDs ? windowSet.WSID + "," : string.Empty) + (windowSet.Name.IndexOfAny(new[] { ',', '"' }) < 0 ? windowSet.Name : "\"" + windowSet.Name.Replace("\"", "\"\"") + "\""));
             m_oStatus.Text = m_oWindowSets.Count + " window sets written to " + Path.GetFileName(m_sFile);
             if (m_bAutoComplete)
                 Close();
