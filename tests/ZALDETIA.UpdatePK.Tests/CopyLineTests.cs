@@ -18,6 +18,27 @@ namespace ZALDETIA.UpdatePK.Tests
         [Fact]
         public void ACopyWhoseConfiguratorIsNotOnThisMachine_AddsNothingAndSaysWhy()
         {
+            CopyWithoutTheConfigurator(null, (quote, line, copied, error, results) =>
+            {
+                Assert.False(copied);
+                Assert.Equal("Can't find the configurator entry for this line item.", error);
+                Assert.Same(line, Assert.Single(quote.LineItemMasters));
+                Assert.Empty(results.AddedLines);
+            });
+        }
+
+        [Fact]
+        public void ACopyOutsideTheAssessmentView_LeavesTheCopiedLinesAssessmentConfiguration()
+        {
+            CopyWithoutTheConfigurator(line =>
+            {
+                line.UnitConfiguration = "<unit />";
+                line.TouchQuote.AssessmentUnitConfiguration = "<assessment />";
+            }, (quote, line, copied, error, results) => Assert.Equal("<assessment />", line.TouchQuote.AssessmentUnitConfiguration));
+        }
+
+        private static void CopyWithoutTheConfigurator(Action<clsLineItemMaster> prepare, Action<clsQuotation, clsLineItemMaster, bool, string, EditItemSharedResults> check)
+        {
             string folder = Path.Combine(Path.GetTempPath(), "updatepk" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(folder);
             try
@@ -34,6 +55,7 @@ namespace ZALDETIA.UpdatePK.Tests
                 clsApplicationObject appObject = new clsApplicationObject { User = new clsUser(), AppConfig = new clsApplicationConfiguration(folder), LocalDataAccess = localData };
                 clsLineItemMaster line = new clsLineItemMaster(1) { Quantity = 1, ConfiguratorID = Guid.NewGuid() };
                 line.LineItems.Add(new clsLineItem { Quantity = 1, ConfiguratorType = ConfiguratorTypes.WindowAndDoor });
+                prepare?.Invoke(line);
                 clsQuotation quote = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.Work };
                 quote.LineItemMasters.Add(line);
                 Guid newID = Guid.Empty;
@@ -42,10 +64,7 @@ namespace ZALDETIA.UpdatePK.Tests
                 bool copied = new EditItemShared(appObject, new ProgrammingPoints(), null)
                     .CopyItem(quote, line, false, false, ref newID, false, -1, ref error, false, 0, false, out EditItemSharedResults results);
 
-                Assert.False(copied);
-                Assert.Equal("Can't find the configurator entry for this line item.", error);
-                Assert.Same(line, Assert.Single(quote.LineItemMasters));
-                Assert.Empty(results.AddedLines);
+                check(quote, line, copied, error, results);
             }
             finally
             {

@@ -416,7 +416,7 @@ namespace TormeVex.Quotation
             return clone;
         }
 
-        /// <summary>A copy of the line with a new ID and the given number; its line items are copied with new IDs.</summary>
+        /// <summary>A copy of the line with a new ID and the given number; its line items are copied with new IDs, and its touch quote data is its own.</summary>
         public clsLineItemMaster SmartClone(int number)
         {
             clsLineItemMaster clone = new clsLineItemMaster();
@@ -430,6 +430,7 @@ namespace TormeVex.Quotation
             clone.LineItemMasterID = Guid.NewGuid();
             clone.Number = number;
             clone.AssociatedProductGroups = new List<string>(AssociatedProductGroups);
+            clone.TouchQuote = TouchQuote?.Clone();
             clone.DrawingFileNames.AddRange(DrawingFileNames);
             foreach (clsLineItem item in LineItems)
             {
