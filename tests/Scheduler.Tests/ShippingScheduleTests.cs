@@ -57,6 +57,22 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void TheShippingSchedulesFilterDialogCancelledLeavesTheViewsOwnFilters()
+        {
+            m_oData.Procedures["GetOrdersWithStatusFiltered"] = ScreenData.Table("WorkOrderNumber");
+            m_oData.Procedures["LoadSearchFilter"] = ScreenData.Table("Serialization");
+            Form schedule = (Form)m_oWindow.OpenScreen("Shipping/Shipping Schedule");
+            schedule.Hide();
+            ShippingScheduleControl control = Find<ShippingScheduleControl>(schedule, "shippingScheduleControl1");
+            control.View.Fields[0].Filters.Add("= 'Smith'");
+
+            MessageBoxCloser.Answer(() => control.ApplyFilterFillData(false), dialog => DialogResult.Cancel);
+
+            Assert.Equal(new[] { "= 'Smith'" }, control.View.Fields[0].Filters);
+            schedule.Dispose();
+        }
+
+        [Fact]
         public void TheShippingSchedulesFilterOnAShipDateKeepsTheOrdersOfThatDayWhateverTheirHour()
         {
             System.Data.DataTable rows = ScreenData.Table("WorkOrderNumber");

@@ -350,7 +350,7 @@ namespace ZALDETIA.View
         public IView CloneMe()
         {
             BaseView clone = (BaseView)MemberwiseClone();
-            clone.Fields = new List<ViewField>(Fields);
+            clone.Fields = Fields.Select(field => field.CloneMe()).ToList();
             clone.ViewItems = new ViewItemCollection();
             foreach (ViewItem item in ViewItems)
                 clone.ViewItems.Add((ViewItem)item.CloneMe());

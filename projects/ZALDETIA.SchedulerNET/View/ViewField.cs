@@ -47,6 +47,14 @@ namespace ZALDETIA.View
         public string AssemblyName { get; set; } = string.Empty;
         public bool DirectlyRelatedAssembliesOnly { get; set; }
 
+        /// <summary>A copy of the field with its own filters (a view's copy keeps its filters when the view's are cleared).</summary>
+        public ViewField CloneMe()
+        {
+            ViewField clone = (ViewField)MemberwiseClone();
+            clone.Filters = new List<string>(Filters);
+            return clone;
+        }
+
         public override string ToString()
         {
             return Name;
