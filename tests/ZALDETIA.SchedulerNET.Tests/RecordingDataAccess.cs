@@ -41,6 +41,10 @@ namespace ZALDETIA.SchedulerNET.Tests
         public Dictionary<Guid, string> ReleasedRuns = new Dictionary<Guid, string>();
         public HashSet<Guid> ChangedShipDates = new HashSet<Guid>();
 
+        public TormeVex.ShippingMethodList ShippingMethods = new TormeVex.ShippingMethodList();
+
+        public override TormeVex.ShippingMethodList GetShippingMethods() { return ShippingMethods; }
+
         public override bool IsItemMTO(Guid LineItemID) { return false; }
 
         public override System.Collections.ArrayList GetAllActiveReportsForReportTypeAndAllSubreports(SchedulerActiveReportTypes Type) { return new System.Collections.ArrayList(); }

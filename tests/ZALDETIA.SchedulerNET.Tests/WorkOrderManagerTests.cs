@@ -96,5 +96,28 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal("Adjusted work orders can not have their status changed.", refusal);
             Assert.Empty(data.Writes);
         }
+
+        [Fact]
+        public void AShipMethodChangeIsNotAcceptedBeforeAMethodIsChosen()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            data.ShippingMethods.Add(new ShippingMethod { Name = "Truck", ShippingMethodID = Guid.NewGuid() });
+            WorkOrderManager manager = new WorkOrderManager(data, data.SchedulerConfiguration);
+            bool choose = false, changed = true;
+            Func<Form, DialogResult> pressOK = dialog =>
+            {
+                if (choose)
+                    ((ComboBox)dialog.Controls.Find("cboMethod", true).Single()).SelectedIndex = 0;
+                ((Button)dialog.AcceptButton).PerformClick();
+                return dialog.DialogResult == DialogResult.OK ? DialogResult.OK : DialogResult.Cancel;
+            };
+
+            MessageBoxCloser.Answer(() => changed = manager.ChangeShipMethod(new WorkOrderList { Order("4001", 1) }), pressOK);
+            Assert.False(changed);
+
+            choose = true;
+            MessageBoxCloser.Answer(() => changed = manager.ChangeShipMethod(new WorkOrderList { Order("4001", 1) }), pressOK);
+            Assert.True(changed);
+        }
     }
 }

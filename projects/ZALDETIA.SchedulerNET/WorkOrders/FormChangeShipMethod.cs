@@ -19,7 +19,9 @@ namespace ZALDETIA.SchedulerNET
             foreach (ShippingMethod method in DataAccess.GetShippingMethods())
                 cboMethod.Items.Add(method);
             cboMethod.DisplayMember = "Name";
-            Button btnOK = new Button { Name = "btnOK", Text = "OK", DialogResult = DialogResult.OK, Location = new Point(174, 45) };
+            Button btnOK = new Button { Name = "btnOK", Text = "OK", DialogResult = DialogResult.OK, Location = new Point(174, 45), Enabled = false };
+            // The callers hand in no current method and store the chosen one's ID: OK waits for a choice.
+            cboMethod.SelectedIndexChanged += delegate { btnOK.Enabled = cboMethod.SelectedItem != null; };
             Button btnCancel = new Button { Name = "btnCancel", Text = "Cancel", DialogResult = DialogResult.Cancel, Location = new Point(255, 45) };
             Controls.AddRange(new Control[] { lblMethod, cboMethod, btnOK, btnCancel });
             AcceptButton = btnOK;
@@ -38,7 +40,7 @@ namespace ZALDETIA.SchedulerNET
             set { Text = value; }
         }
 
-        /// <summary>The method chosen (153 reads its name); null when none is.</summary>
+        /// <summary>The method chosen (153 reads its name).</summary>
         public ShippingMethod ShippingMethod
         {
             get { return (ShippingMethod)cboMethod.SelectedItem; }
