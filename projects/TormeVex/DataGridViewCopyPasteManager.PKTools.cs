@@ -48,7 +48,7 @@ namespace TormeVex
             foreach (string line in lines)
             {
                 if (insertRows || rowIndex >= grid.Rows.Count || grid.Rows[rowIndex].IsNewRow)
-                    grid.Rows.Insert(Math.Min(rowIndex, grid.NewRowIndex < 0 ? grid.Rows.Count : grid.NewRowIndex), 1);
+                    DataGridViewHelper.InsertRowAt(grid, Math.Min(rowIndex, grid.NewRowIndex < 0 ? grid.Rows.Count : grid.NewRowIndex));
 
                 string[] values = line.Split('\t');
                 for (int i = 0; i < values.Length && i < columns.Length; i++)

@@ -1,3 +1,5 @@
+using System.ComponentModel;
+using System.Data;
 using System.Linq;
 using System.Windows.Forms;
 
@@ -42,10 +44,26 @@ namespace TormeVex
         {
             int index = grid.CurrentCell != null ? grid.CurrentCell.RowIndex
                 : (grid.NewRowIndex >= 0 ? grid.NewRowIndex : grid.Rows.Count);
-            grid.Rows.Insert(index, 1);
+            InsertRowAt(grid, index);
             if (grid.Columns.Count > 0)
                 grid.CurrentCell = grid[grid.CurrentCell != null ? grid.CurrentCell.ColumnIndex : 0, index];
             return index;
+        }
+
+        /// <summary>
+        /// Inserts an empty row at the index: a grid bound to a table takes no rows of its own,
+        /// so there the row goes into the table before the bound row at the index, or at its end.
+        /// </summary>
+        internal static void InsertRowAt(DataGridView grid, int index)
+        {
+            var view = ListBindingHelper.GetList(grid.DataSource, grid.DataMember) as DataView;
+            if (view == null)
+            {
+                grid.Rows.Insert(index, 1);
+                return;
+            }
+            var bound = index < grid.Rows.Count ? grid.Rows[index].DataBoundItem as DataRowView : null;
+            view.Table.Rows.InsertAt(view.Table.NewRow(), bound != null && !bound.IsNew ? view.Table.Rows.IndexOf(bound.Row) : view.Table.Rows.Count);
         }
 
         /// <summary>

@@ -73,5 +73,43 @@ namespace WeltaRiaEditor.Screens.Tests
                 Assert.Equal("PC1", Clipboard.GetText().Split('\t')[0]);
             }
         }
+
+        // The table rows' price codes, in order.
+        private static string[] Codes(PricingCodes form)
+        {
+            return ((DataTable)Grid(form).DataSource).Rows.Cast<DataRow>().Select(r => Convert.ToString(r["pricecode"])).ToArray();
+        }
+
+        [Fact]
+        public void InsertAddsATableRowBeforeTheCurrentRowAndLeavesTheOthers()
+        {
+            using (var form = ModelTable(new object[] { "PC1" }, new object[] { "PC2" }))
+            {
+                form.Show();
+                DataGridView grid = Grid(form);
+                grid.CurrentCell = grid[grid.Columns["colPricecode"].Index, 1];
+
+                Click(form, "toolStripButtonInsertRow");
+                grid.CurrentCell.Value = "NEW";
+
+                Assert.Equal(new[] { "PC1", "NEW", "PC2" }, Codes(form));
+            }
+        }
+
+        [Fact]
+        public void CopiedRowsAreInsertedAsTableRowsBeforeTheCurrentRow()
+        {
+            using (var form = ModelTable(new object[] { "PC1" }, new object[] { "PC2" }))
+            {
+                form.Show();
+                DataGridView grid = Grid(form);
+                grid.CurrentCell = grid[grid.Columns["colPricecode"].Index, 1];
+                Clipboard.SetText("NEW\tBLUE\r\n");
+
+                Click(form, "toolStripButtonInsertCopiedRows");
+
+                Assert.Equal(new[] { "PC1", "NEW", "PC2" }, Codes(form));
+            }
+        }
     }
 }
