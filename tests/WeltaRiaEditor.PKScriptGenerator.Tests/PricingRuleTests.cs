@@ -79,6 +79,27 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.Equal("1677.375", Priced(Loaded(script, "PK135AreaUnrounded"), "White", false, 35.5f, 47.25f));
         }
 
+        [Fact]
+        public void AUnitedInchPricingVariableAddsTheRoundedSizesAndRoundsTheSum()
+        {
+            var unitedInch = new CustomCalculation { ID = 1, Name = "UI", Variable = CustomCalculationVariables.UnitedInch, Dimension = CustomCalculationDimensions.Unit,
+                PreRoundingDirection = RoundingDirectionsApplication.Up, PreRoundingPrecision = 1, PostRoundingDirection = RoundingDirectionsApplication.Nearest, PostRoundingPrecision = 10 };
+            string script = Generated(new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = AreaLabor, Action = SRActions.Set, ValuePricingVariable = unitedInch });
+
+            // 35 1/2 and 47 1/4 rounded up are 36 and 48, 84 united inches, 80 to the nearest 10.
+            Assert.Equal("80", Priced(Loaded(script, "PK135UnitedInch"), "White", false, 35.5f, 47.25f));
+        }
+
+        [Fact]
+        public void ADiagonalPricingVariableIsTheHypotenuseOfTheRoundedSizes()
+        {
+            var diagonal = new CustomCalculation { ID = 1, Name = "Diagonal", Variable = CustomCalculationVariables.Diagonal, Dimension = CustomCalculationDimensions.Unit,
+                PreRoundingDirection = RoundingDirectionsApplication.Up, PreRoundingPrecision = 1 };
+            string script = Generated(new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = AreaLabor, Action = SRActions.Set, ValuePricingVariable = diagonal });
+
+            Assert.Equal("60", Priced(Loaded(script, "PK135Diagonal"), "White", false, 35.5f, 47.25f));
+        }
+
         private static PriceMod AreaLabor => new PriceMod { ID = 1, Name = "Labor", Type = PriceModTypes.Unit, MaxValue = 100000, Temporary = false };
 
         /// <summary>The pricing entry (PK library 135) the generator writes for the rule 'white direct set' with that action.</summary>

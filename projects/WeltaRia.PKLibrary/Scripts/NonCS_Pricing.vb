@@ -324,13 +324,33 @@ Public MustInherit Class NonCS_Pricing
     ''' </summary>
     Protected Function CalculateArea(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, Optional ByVal PrePrecision As Single = 0, Optional ByVal PreDirection As RoundingDirections = RoundingDirections.None, Optional ByVal PostPrecision As Single = 0, Optional ByVal PostDirection As RoundingDirections = RoundingDirections.None) As Single
         Dim fWidth, fHeight As Single
-        If SourceGlass IsNot Nothing Then
-            fWidth = SourceGlass.Width : fHeight = SourceGlass.Height
-        ElseIf SourceUnit IsNot Nothing Then
-            fWidth = SourceUnit.Width : fHeight = SourceUnit.Height
-        End If
-        Return RoundedBy(RoundedBy(fWidth, PrePrecision, PreDirection) * RoundedBy(fHeight, PrePrecision, PreDirection), PostPrecision, PostDirection)
+        SizeOf(SourceUnit, SourceGlass, PrePrecision, PreDirection, fWidth, fHeight)
+        Return RoundedBy(fWidth * fHeight, PostPrecision, PostDirection)
     End Function
+
+    ''' <summary>The united inches of the glass or the unit (SharedLibrary's width plus height), its sizes and the sum rounded as CalculateArea rounds them.</summary>
+    Protected Function CalculateUnitedInch(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, Optional ByVal PrePrecision As Single = 0, Optional ByVal PreDirection As RoundingDirections = RoundingDirections.None, Optional ByVal PostPrecision As Single = 0, Optional ByVal PostDirection As RoundingDirections = RoundingDirections.None) As Single
+        Dim fWidth, fHeight As Single
+        SizeOf(SourceUnit, SourceGlass, PrePrecision, PreDirection, fWidth, fHeight)
+        Return RoundedBy(CSng(SharedLibrary.MathHelpers.CalculateUnitedInch(fWidth, fHeight)), PostPrecision, PostDirection)
+    End Function
+
+    ''' <summary>The diagonal of the glass or the unit (SharedLibrary's hypotenuse of its width and height), its sizes and the diagonal rounded as CalculateArea rounds them.</summary>
+    Protected Function CalculateDiagonal(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, Optional ByVal PrePrecision As Single = 0, Optional ByVal PreDirection As RoundingDirections = RoundingDirections.None, Optional ByVal PostPrecision As Single = 0, Optional ByVal PostDirection As RoundingDirections = RoundingDirections.None) As Single
+        Dim fWidth, fHeight As Single
+        SizeOf(SourceUnit, SourceGlass, PrePrecision, PreDirection, fWidth, fHeight)
+        Return RoundedBy(CSng(SharedLibrary.MathHelpers.SolvePythagorian(fWidth, fHeight, Double.Epsilon)), PostPrecision, PostDirection)
+    End Function
+
+    ''' <summary>The width and height of the glass, or of the unit when no glass is given, each rounded to the pre-rounding precision in its direction.</summary>
+    Private Shared Sub SizeOf(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal PrePrecision As Single, ByVal PreDirection As RoundingDirections, ByRef Width As Single, ByRef Height As Single)
+        If SourceGlass IsNot Nothing Then
+            Width = SourceGlass.Width : Height = SourceGlass.Height
+        ElseIf SourceUnit IsNot Nothing Then
+            Width = SourceUnit.Width : Height = SourceUnit.Height
+        End If
+        Width = RoundedBy(Width, PrePrecision, PreDirection) : Height = RoundedBy(Height, PrePrecision, PreDirection)
+    End Sub
 
     ''' <summary>The value rounded to the precision in the direction (Round); a precision of 0 or the direction None leaves it.</summary>
     Private Shared Function RoundedBy(ByVal Value As Single, ByVal Precision As Single, ByVal Direction As RoundingDirections) As Single
