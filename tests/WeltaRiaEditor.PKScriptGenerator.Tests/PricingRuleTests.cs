@@ -100,6 +100,49 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.Equal("60", Priced(Loaded(script, "PK135Diagonal"), "White", false, 35.5f, 47.25f));
         }
 
+        [Fact]
+        public void AWindowsetsPricingVariableIsCalculatedOnTheWindowsetsSize()
+        {
+            var labor = new PriceMod { ID = 1, Name = "Labor", Type = PriceModTypes.Windowset, MaxValue = 100000, Temporary = false };
+            var area = new CustomCalculation { ID = 1, Name = "Area", Variable = CustomCalculationVariables.Area, Dimension = CustomCalculationDimensions.Unit,
+                PreRoundingDirection = RoundingDirectionsApplication.Up, PreRoundingPrecision = 1 };
+            string script = Generated(new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = labor, Action = SRActions.Set, ValuePricingVariable = area });
+
+            Assert.Contains("CalculateArea(New WindowsetPricingCalculationParams(windowsetPMC.ContainingWindowset", script);
+            Assert.Equal("1728", Priced(Loaded(script, "PK135WindowsetArea"), "White", true, 35.5f, 47.25f));
+        }
+
+        [Fact]
+        public void AWindowsetsDimensionalLookupLooksUpTheWindowsetsSizeInThePriceBook()
+        {
+            var labor = new PriceMod { ID = 1, Name = "Labor", Type = PriceModTypes.Windowset, MaxValue = 100000, Temporary = false };
+            var table = new RuleLookup { Name = "Sizes", LookupType = RuleLookupTypes.Dimensional, CalcDimension = CustomCalculationDimensions.Unit, LookupMethod = RuleDimLookupRoundingOrders.InterpolateThenWidth };
+            string script = Generated(new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = labor, Action = SRActions.Set, ValuePricingLookup = table });
+
+            var pricing = Loaded(script, "PK135WindowsetLookup");
+            pricing.DataAccess = (WeltaRia.Data.IDataAccess)new SizeTable().GetTransparentProxy();
+            Assert.Equal("1728", Priced(pricing, "White", true, 36f, 48f));
+            Assert.Equal("Sizes 1: 36 x 48", SizeTable.Last);
+        }
+
+        /// <summary>A data access whose dimension price table prices a size at its width by its height, and keeps the table, book and size it was asked for.</summary>
+        private class SizeTable : System.Runtime.Remoting.Proxies.RealProxy
+        {
+            public static string Last;
+            public SizeTable() : base(typeof(WeltaRia.Data.IAppDataAccess)) { }
+            public override System.Runtime.Remoting.Messaging.IMessage Invoke(System.Runtime.Remoting.Messaging.IMessage msg)
+            {
+                var call = (System.Runtime.Remoting.Messaging.IMethodCallMessage)msg;
+                object result = null;
+                if (call.MethodName == "LookupPricingDim")
+                {
+                    Last = call.Args[0] + " " + call.Args[call.ArgCount - 1] + ": " + call.Args[2] + " x " + call.Args[3];
+                    result = (float)call.Args[2] * (float)call.Args[3];
+                }
+                return new System.Runtime.Remoting.Messaging.ReturnMessage(result, call.Args, call.ArgCount, call.LogicalCallContext, call);
+            }
+        }
+
         private static PriceMod AreaLabor => new PriceMod { ID = 1, Name = "Labor", Type = PriceModTypes.Unit, MaxValue = 100000, Temporary = false };
 
         /// <summary>The pricing entry (PK library 135) the generator writes for the rule 'white direct set' with that action.</summary>
@@ -143,7 +186,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             common.Windows.Add(unit);
             if (inAWindowset)
             {
-                var windowset = new AWindowset();
+                var windowset = new AWindowset { Width = width, Height = height };
                 windowset.Windows.Add(unit);
                 common.WindowSets.Add(windowset);
             }

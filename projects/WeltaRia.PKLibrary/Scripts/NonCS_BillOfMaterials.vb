@@ -31,6 +31,19 @@ Public MustInherit Class NonCS_BillOfMaterials
         Public Property SourceCommon As AVSACommon
     End Class
 
+    ''' <summary>What a value rule of a standard PK 3.5.1015 and later sets when it works on a value not yet set: the rule's ID ({0}) and what it did ({1}), as the generator writes it inline for earlier PKs.</summary>
+    Protected m_sError As String = "**A rule (rule ID {0}) attempted to {1} this value before the value had been set**"
+
+    ''' <summary>Reads a value rule's text as a number, in the invariant culture as the generator's inline form for earlier PKs does; False when it is not one.</summary>
+    Protected Function FormatAsSingle(ByVal Value As String, ByRef Result As Single) As Boolean
+        Return Single.TryParse(Value, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Result)
+    End Function
+
+    ''' <summary>A value rule's number as text, in the invariant culture as FormatAsSingle reads it.</summary>
+    Protected Function SingleToString(ByVal Value As Single) As String
+        Return Value.ToString(Globalization.CultureInfo.InvariantCulture)
+    End Function
+
     Protected Overridable Function CustomBOMValue(FunctionName As String, Params As CustomBOMValueParam) As String
         Return String.Empty
     End Function

@@ -301,18 +301,36 @@ Public MustInherit Class NonCS_Pricing
     ''' </summary>
     Protected Function DimensionalLookup(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, ByVal UseCallSize As Boolean, ByVal RoundFirstBy As RoundFirst, ByVal PriceTable As String, ByVal PriceBookID As Integer) As Single
         Dim fWidth, fHeight As Single
-        If SourceGlass IsNot Nothing Then
-            fWidth = SourceGlass.Width : fHeight = SourceGlass.Height
-        ElseIf SourceUnit IsNot Nothing Then
-            fWidth = SourceUnit.Width : fHeight = SourceUnit.Height
-        End If
+        SizeOf(SourceUnit, SourceGlass, 0, RoundingDirections.None, fWidth, fHeight)
+        Return LookupBySize(DataAccess, PriceTable, "0", fWidth, fHeight, RoundFirstBy, PriceBookID)
+    End Function
+
+    ''' <summary>A window set's dimensional lookup, as the generator writes it for a window set's price modifier: the window set, the lookup's arguments, the price book and the data access.</summary>
+    Public Class WindowsetPricingDimensionLookupParams
+        Public Sub New(ByVal SourceWindowset As AWindowset, ByVal DimensionSet As DimensionSets, ByVal UseCallSize As Boolean, ByVal RoundFirstBy As RoundFirst, ByVal PriceTable As String, ByVal PriceGroup As Integer, ByVal PriceBookID As Integer, ByVal DataAccess As IDataAccess)
+            Me.Windowset = SourceWindowset : Me.RoundFirstBy = RoundFirstBy : Me.PriceTable = PriceTable : Me.PriceGroup = PriceGroup : Me.PriceBookID = PriceBookID : Me.DataAccess = DataAccess
+        End Sub
+        Public ReadOnly Property Windowset As AWindowset
+        Public ReadOnly Property RoundFirstBy As RoundFirst
+        Public ReadOnly Property PriceTable As String
+        Public ReadOnly Property PriceGroup As Integer
+        Public ReadOnly Property PriceBookID As Integer
+        Public ReadOnly Property DataAccess As IDataAccess
+    End Class
+
+    ''' <summary>The price of a dimension price table row for the window set's size, looked up as a unit's is.</summary>
+    Protected Function DimensionalLookup(ByVal Params As WindowsetPricingDimensionLookupParams) As Single
+        Return LookupBySize(Params.DataAccess, Params.PriceTable, Params.PriceGroup.ToString(), Params.Windowset.Width, Params.Windowset.Height, Params.RoundFirstBy, Params.PriceBookID)
+    End Function
+
+    Private Shared Function LookupBySize(ByVal DataAccess As IDataAccess, ByVal PriceTable As String, ByVal PriceGroup As String, ByVal Width As Single, ByVal Height As Single, ByVal RoundFirstBy As RoundFirst, ByVal PriceBookID As Integer) As Single
         Dim eReturnCode As PricingReturnCodes
         Dim oAppDataAccess As WeltaRia.Data.IAppDataAccess = TryCast(DataAccess, WeltaRia.Data.IAppDataAccess)
         Select Case RoundFirstBy
             Case RoundFirst.Height, RoundFirst.Width, RoundFirst.HeightBothWidth, RoundFirst.WidthBothHeight
-                If oAppDataAccess IsNot Nothing Then Return oAppDataAccess.LookupPricingDim(PriceTable, "0", fWidth, fHeight, eReturnCode, RoundFirstBy, PriceBookID)
+                If oAppDataAccess IsNot Nothing Then Return oAppDataAccess.LookupPricingDim(PriceTable, PriceGroup, Width, Height, eReturnCode, RoundFirstBy, PriceBookID)
         End Select
-        Return DataAccess.LookupPricingDim(PriceTable, "0", fWidth, fHeight, eReturnCode, PriceBookID)
+        Return DataAccess.LookupPricingDim(PriceTable, PriceGroup, Width, Height, eReturnCode, PriceBookID)
     End Function
 
     ''' <summary>
@@ -340,6 +358,29 @@ Public MustInherit Class NonCS_Pricing
         Dim fWidth, fHeight As Single
         SizeOf(SourceUnit, SourceGlass, PrePrecision, PreDirection, fWidth, fHeight)
         Return RoundedBy(CSng(SharedLibrary.MathHelpers.SolvePythagorian(fWidth, fHeight, Double.Epsilon)), PostPrecision, PostDirection)
+    End Function
+
+    ''' <summary>A window set's calculation, as the generator writes it for a window set's price modifier: the window set's size, each rounded to the pre-rounding precision in its direction, and the post-rounding.</summary>
+    Public Class WindowsetPricingCalculationParams
+        Public Sub New(ByVal SourceWindowset As AWindowset, ByVal DimensionSet As DimensionSets, ByVal PrePrecision As Single, ByVal PreDirection As RoundingDirections, ByVal PostPrecision As Single, ByVal PostDirection As RoundingDirections)
+            Width = RoundedBy(SourceWindowset.Width, PrePrecision, PreDirection) : Height = RoundedBy(SourceWindowset.Height, PrePrecision, PreDirection)
+            Me.PostPrecision = PostPrecision : Me.PostDirection = PostDirection
+        End Sub
+        Public ReadOnly Property Width As Single
+        Public ReadOnly Property Height As Single
+        Public ReadOnly Property PostPrecision As Single
+        Public ReadOnly Property PostDirection As RoundingDirections
+    End Class
+
+    ''' <summary>The window set's area, united inches or diagonal, as a unit's.</summary>
+    Protected Function CalculateArea(ByVal Params As WindowsetPricingCalculationParams) As Single
+        Return RoundedBy(Params.Width * Params.Height, Params.PostPrecision, Params.PostDirection)
+    End Function
+    Protected Function CalculateUnitedInch(ByVal Params As WindowsetPricingCalculationParams) As Single
+        Return RoundedBy(CSng(SharedLibrary.MathHelpers.CalculateUnitedInch(Params.Width, Params.Height)), Params.PostPrecision, Params.PostDirection)
+    End Function
+    Protected Function CalculateDiagonal(ByVal Params As WindowsetPricingCalculationParams) As Single
+        Return RoundedBy(CSng(SharedLibrary.MathHelpers.SolvePythagorian(Params.Width, Params.Height, Double.Epsilon)), Params.PostPrecision, Params.PostDirection)
     End Function
 
     ''' <summary>The width and height of the glass, or of the unit when no glass is given, each rounded to the pre-rounding precision in its direction.</summary>
