@@ -47,7 +47,6 @@ namespace WeltaRia.DaltaRix
                 return false;
             }
             downloadAsTwoStep = oQuote.QuoteType == QuoteTypes.TwoStep;
-            oQuote.PIT.gUserID = m_oUser.UserID;
             return m_oLocalDataAccess.AddSmartQuote(oQuote, m_oUser.UserID, deleteMissingLines,
                 markChanged ? LocalQuoteDirtyBit.Changed : LocalQuoteDirtyBit.ZALDETIASync);
         }

@@ -31,7 +31,7 @@ namespace WeltaRia.DaltaRix.Tests
             try
             {
                 File.WriteAllText(folder + "BraberenIP.config", "<config><servers RemoteServer1=\"http://127.0.0.1:" + port + "\" QuoteService=\"/QuoteService.asmx\" /></config>");
-                clsQuotation onServer = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuoteType = QuoteTypes.TwoStep };
+                clsQuotation onServer = new clsQuotation(new PersonalInfoTag { gUserID = Guid.NewGuid() }) { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuoteType = QuoteTypes.TwoStep };
                 onServer.AddLineItemMaster(new clsLineItemMaster { Description = "Casement" });
                 File.WriteAllText(folder + "Quotes" + Path.DirectorySeparatorChar + onServer.QuotationID + ".xml", onServer.GetSerialization());
                 clsDataAccess store = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.NewGuid(), new LocalDataAccessConfiguration(), new CacheOptions { Enabled = true });
@@ -42,8 +42,8 @@ namespace WeltaRia.DaltaRix.Tests
                 Assert.True(twoStep);
                 clsQuotation loaded = new clsQuotation { QuotationID = onServer.QuotationID };
                 Assert.True(store.LoadQuote(ref loaded));
-                Assert.Equal(new object[] { "Lake house", "Casement", LocalQuoteDirtyBit.ZALDETIASync },
-                    new object[] { loaded.ProjectName, loaded.LineItemMasters[0].Description, store.GetQuoteDirtyBit(onServer.QuotationID) });
+                Assert.Equal(new object[] { "Lake house", "Casement", LocalQuoteDirtyBit.ZALDETIASync, onServer.PIT.gUserID },
+                    new object[] { loaded.ProjectName, loaded.LineItemMasters[0].Description, store.GetQuoteDirtyBit(onServer.QuotationID), loaded.PIT.gUserID });
 
                 Assert.False(download.DownloadQuote(Guid.NewGuid(), out twoStep, true, false, false, false, true, false));
             }
