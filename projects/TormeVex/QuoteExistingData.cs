@@ -11,7 +11,8 @@ namespace TormeVex
             QuoteID = quoteID;
         }
 
-        public DateTime NewQuoteLastModified { get; set; }
+        /// <summary>This save's last-modified stamp, renewed on each save: the server's time of it (ServerTime).</summary>
+        public DateTime NewQuoteLastModified { get { return ServerTime; } }
         public bool QuoteExists { get; set; }
         public bool QuoteSeemsLikeStub { get; set; }
         public DateTime ExistingQuoteLastModified { get; set; }

@@ -60,9 +60,16 @@ namespace ZALDETIA.RemoteDataAccessSQL
             }
         }
 
-        /// <summary>The Quotes columns of the save: one parameter per field of the quote.</summary>
+        /// <summary>
+        /// The Quotes columns of the save: the owner the loads read back as the quote's PIT, the
+        /// creation date (the server's time on insert, kept on update) and this save's
+        /// last-modified stamp, then one parameter per field of the quote.
+        /// </summary>
         private void FillQuoteParameters(SqlCommand cmd, clsQuotation quote, QuoteExistingData existingQuote)
         {
+            cmd.Parameters.AddWithValue("@UserID", quote.PIT.gUserID);
+            cmd.Parameters.AddWithValue("@CreationDate", existingQuote.QuoteExists && existingQuote.CreationDate != DateTime.MinValue ? existingQuote.CreationDate : existingQuote.ServerTime);
+            cmd.Parameters.AddWithValue("@QuoteLastModified", existingQuote.NewQuoteLastModified);
             AddFieldParameters(cmd, quote);
         }
 
