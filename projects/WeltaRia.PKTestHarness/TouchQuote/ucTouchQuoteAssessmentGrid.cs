@@ -101,11 +101,15 @@ namespace WeltaRia.TouchQuote
             cboProducts.SelectedIndex = m_oProductInfo.Count > 0 ? 0 : -1;
         }
 
-        /// <summary>A line the configurator returned: a new one joins its product; either way it is the one edited last.</summary>
+        /// <summary>A line the configurator returned: a new one joins its product, an edited one (a line of its ID,
+        /// which the quote's EditLineItemMaster replaces) takes its row; either way it is the one edited last.</summary>
         public void UpdateGridAfterConfigureLine(clsLineItemMaster line)
         {
-            if (!m_oProductInfo.Values.Any(x => x.GetLines().Contains(line)))
+            List<clsLineItemMaster> lines = m_oProductInfo.Values.Select(x => x.GetLines()).FirstOrDefault(x => x.Exists(l => l.LineItemMasterID == line.LineItemMasterID));
+            if (lines == null)
                 AddToProduct(line);
+            else
+                lines[lines.FindIndex(l => l.LineItemMasterID == line.LineItemMasterID)] = line;
             MostRecentlyEditedLine = line;
             QuoteIsDirty = true;
             ShowLines();
