@@ -410,6 +410,21 @@ namespace WeltaRiaEditor
             }
         }
 
+        /// <summary>The window editor over a window (null: a new one); it saves as it closes, so the lists are read again.</summary>
+        private void ShowWindowEditor(Window window)
+        {
+            try
+            {
+                using (frmWindow editor = new frmWindow(window, AppObject))
+                    editor.ShowDialog(this);
+                LoadWindowSets();
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(this, ex.Message, Strings.ApplicationName);
+            }
+        }
+
         private void DeleteSelectedWindowSet()
         {
             if (lstWindowSets.SelectedItem is WindowSet windowSet)
@@ -675,7 +690,7 @@ namespace WeltaRiaEditor
         private void switchParametricToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void toolStripMenuItemClientGroupings_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void toolStripMenuItemImportMapping_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void tsbtnAddWindow_Click(object sender, EventArgs e) { ShowScreen(() => new frmWindow(null, AppObject)); }
+        private void tsbtnAddWindow_Click(object sender, EventArgs e) { ShowWindowEditor(null); }
         private void tsbtnAddWindowSet_Click(object sender, EventArgs e) { ShowWindowSetEditor(-1); }
         private void tsbtnCopyWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsbtnCopyWindowSets_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
@@ -688,7 +703,7 @@ namespace WeltaRiaEditor
         private void tsbtnEditWindow_Click(object sender, EventArgs e)
         {
             if (lstWindows.SelectedItem is Window window)
-                ShowScreen(() => new frmWindow(window, AppObject));
+                ShowWindowEditor(window);
         }
         private void tsbtnEditWindowset_Click(object sender, EventArgs e)
         {
