@@ -66,8 +66,12 @@ namespace ZALDETIA.InventoryManager
             m_oType.Name = txtName.Text.Trim();
             m_oType.Prefix = txtPrefix.Text.Trim();
             m_oDataAccess.SaveContainerType(m_oType);
-            if (!lstTypes.Items.Contains(m_oType))
+            // A saved type is set again in its place, so the list shows its new name.
+            int index = lstTypes.Items.IndexOf(m_oType);
+            if (index < 0)
                 lstTypes.Items.Add(m_oType);
+            else
+                lstTypes.Items[index] = m_oType;
             lstTypes.SelectedItem = m_oType;
         }
     }
