@@ -325,10 +325,17 @@ namespace WeltaRiaEditor
             }
         }
 
+        /// <summary>Lists the window sets and windows; the set and window selected stay selected where the lists still hold them.</summary>
         private void LoadWindowSets()
         {
-            lstWindowSets.DataSource = AppObject.DataAccess.GetAllWindowSets(false);
-            lstWindows.DataSource = AppObject.DataAccess.GetAllWindows(false);
+            int windowSetID = (lstWindowSets.SelectedItem as WindowSet)?.WindowSetID ?? -1;
+            int windowID = (lstWindows.SelectedItem as Window)?.WindowID ?? -1;
+            WindowSetList windowSets = AppObject.DataAccess.GetAllWindowSets(false);
+            WindowList windows = AppObject.DataAccess.GetAllWindows(false);
+            lstWindowSets.DataSource = windowSets;
+            lstWindows.DataSource = windows;
+            lstWindowSets.SelectedItem = windowSets?.Find(w => w.WindowSetID == windowSetID) ?? lstWindowSets.SelectedItem;
+            lstWindows.SelectedItem = windows?.Find(w => w.WindowID == windowID) ?? lstWindows.SelectedItem;
         }
 
         private void FormMain_FormClosing(object sender, FormClosingEventArgs e)

@@ -386,6 +386,28 @@ namespace WeltaRiaEditor.Program.Tests
         }
 
         [Fact]
+        public void OnceTheWindowSetEditorSavesTheListsReadAgainKeepTheEditedSetSelected()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetFullWindowSet"] = new FullWindowSet { ID = 7, FullName = "Casement" };
+            dataAccess.Answers["GetAllWindowSets"] = new WindowSetList { new WindowSet { WindowSetID = 5, stext = "Awning" }, new WindowSet { WindowSetID = 7, stext = "Casement" } };
+            FormMain form = OpenInMemory(EditorMemory.Editor(dataAccess));
+            ListBox windowSets = (ListBox)form.Controls.Find("lstWindowSets", true)[0];
+            windowSets.DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 5, stext = "Awning" }, new WindowSet { WindowSetID = 7, stext = "Casement" } };
+            windowSets.SelectedIndex = 1;
+            ToolStrip tools = (ToolStrip)form.Controls.Find("tsWindowSets", true)[0];
+            MessageBoxCloser.Answer(() => tools.Items["tsbtnEditWindowSet"].PerformClick(), f =>
+            {
+                ((Button)f.Controls.Find("butSave", true)[0]).PerformClick();
+                return DialogResult.OK;
+            });
+            // The next Edit or Delete Window Set acts on the set just edited, not on the list's first.
+            Assert.Equal(7, ((WindowSet)windowSets.SelectedItem).WindowSetID);
+            EditorField.SetValue(form, null);
+            form.Close();
+        }
+
+        [Fact]
         public void AddAndEditWindowOpenTheWindowEditorWhichReadsTheWrapIDsFromTheCatalog()
         {
             FormMain form = OpenInMemory(EditorMemory.Editor());
