@@ -21,12 +21,14 @@ namespace WeltaRia.ClientApplication
             get { return SelectedTab is MasterControl ? ((MasterControl)SelectedTab).Quote : null; }
         }
 
-        /// <summary>Brings the quote's page to the front, on the given tab (null keeps its tab).</summary>
+        /// <summary>Brings the quote's page to the front, on the given tab (null keeps its tab), its lines listed again
+        /// (071 shows the quote again so after the programming points, a custom region or an alternate changed it).</summary>
         public void DisplayQuote(Guid QuoteID, string Tab)
         {
             MasterControl oMasterControl = MasterControls[QuoteID];
             if (Tab != null)
                 oMasterControl.CurrentDisplayedTab = Tab;
+            oMasterControl.ShowLines();
             SelectedTab = oMasterControl;
         }
 

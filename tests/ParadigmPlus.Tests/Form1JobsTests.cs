@@ -59,9 +59,11 @@ namespace ParadigmPlus.Tests
             bool bDirty = false;
             Tabs.CurrentQuote.SetQuoteDirty += (dirty, quote) => bDirty = dirty;
             Tabs.CurrentQuote.QuotationName = "Windows, renamed";
+            Tabs.CurrentQuote.LineItemMasters[1].Description = "Casement, tempered";
 
             m_oProgrammingPoints.GetCustomUIFrameworkInstance().GlobalEventAggregator.GetEvent<RefreshQuoteDisplayFromCustomRegionEvent>().Publish(new RefreshQuoteDisplayFromCustomRegionEventArgs());
             Assert.Equal("Lake house - Windows, renamed", Tabs.SelectedTab.Text);
+            Assert.Equal(new[] { "Picture window", "Casement, tempered" }, ((ListView)Tabs.SelectedTab.Controls["Lines"]).Items.Cast<ListViewItem>().Select(i => i.SubItems[1].Text));
             Assert.True(bDirty);
         }
 
