@@ -80,11 +80,18 @@ namespace WeltaRia
             Favorite selected = GetSelectedFavorite();
             if (DisableDoubleClick || selected == null)
                 return;
+            Favorite edited = selected.Clone();
             using (var window = new FavoritesWindows(appObject, programmingPoints, parentForm))
             {
-                window.InitializedEditFavorite(selected.Clone());
+                window.InitializedEditFavorite(edited);
                 UIHelper.SetWPFWindowWithWinFormsParentWindow(window, parentForm);
                 window.ShowDialog();
+                // A saved edit shows in the list, as 163's Edit button lists the favorites again.
+                if (window.SaveFavoriteCompleted)
+                {
+                    favorites[favorites.IndexOf(selected)] = edited;
+                    Initialize(favorites, appObject, programmingPoints, parentForm);
+                }
             }
         }
     }
