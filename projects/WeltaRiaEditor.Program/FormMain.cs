@@ -325,10 +325,17 @@ namespace WeltaRiaEditor
             }
         }
 
+        /// <summary>Lists the window sets and windows; the set and window selected stay selected where the lists still hold them.</summary>
         private void LoadWindowSets()
         {
-            lstWindowSets.DataSource = AppObject.DataAccess.GetAllWindowSets(false);
-            lstWindows.DataSource = AppObject.DataAccess.GetAllWindows(false);
+            int windowSetID = (lstWindowSets.SelectedItem as WindowSet)?.WindowSetID ?? -1;
+            int windowID = (lstWindows.SelectedItem as Window)?.WindowID ?? -1;
+            WindowSetList windowSets = AppObject.DataAccess.GetAllWindowSets(false);
+            WindowList windows = AppObject.DataAccess.GetAllWindows(false);
+            lstWindowSets.DataSource = windowSets;
+            lstWindows.DataSource = windows;
+            lstWindowSets.SelectedItem = windowSets?.Find(w => w.WindowSetID == windowSetID) ?? lstWindowSets.SelectedItem;
+            lstWindows.SelectedItem = windows?.Find(w => w.WindowID == windowID) ?? lstWindows.SelectedItem;
         }
 
         private void FormMain_FormClosing(object sender, FormClosingEventArgs e)
@@ -403,6 +410,21 @@ namespace WeltaRiaEditor
                 using (FormWindowSet editor = new FormWindowSet(windowSetID, AppObject))
                     if (editor.ShowDialog(this) == DialogResult.OK)
                         LoadWindowSets();
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(this, ex.Message, Strings.ApplicationName);
+            }
+        }
+
+        /// <summary>The window editor over a window (null: a new one); it saves as it closes, so the lists are read again.</summary>
+        private void ShowWindowEditor(Window window)
+        {
+            try
+            {
+                using (frmWindow editor = new frmWindow(window, AppObject))
+                    editor.ShowDialog(this);
+                LoadWindowSets();
             }
             catch (Exception ex)
             {
@@ -675,7 +697,7 @@ namespace WeltaRiaEditor
         private void switchParametricToolStripMenuItem_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void toolStripMenuItemClientGroupings_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void toolStripMenuItemImportMapping_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void tsbtnAddWindow_Click(object sender, EventArgs e) { ShowScreen(() => new frmWindow(null, AppObject)); }
+        private void tsbtnAddWindow_Click(object sender, EventArgs e) { ShowWindowEditor(null); }
         private void tsbtnAddWindowSet_Click(object sender, EventArgs e) { ShowWindowSetEditor(-1); }
         private void tsbtnCopyWindow_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void tsbtnCopyWindowSets_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
@@ -688,7 +710,7 @@ namespace WeltaRiaEditor
         private void tsbtnEditWindow_Click(object sender, EventArgs e)
         {
             if (lstWindows.SelectedItem is Window window)
-                ShowScreen(() => new frmWindow(window, AppObject));
+                ShowWindowEditor(window);
         }
         private void tsbtnEditWindowset_Click(object sender, EventArgs e)
         {
