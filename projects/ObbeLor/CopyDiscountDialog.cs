@@ -11,8 +11,8 @@ namespace ObbeLor
 {
     /// <summary>
     /// The copy-discounts wizard's window: shows the wizard's current step (choose discounts,
-    /// choose customers, copy summary) in its view, with the wizard's commands as buttons, and
-    /// closes when the wizard asks.
+    /// choose customers, copy summary) in its view, with the wizard's commands as buttons (each
+    /// shown as the current step's matching Visibility says), and closes when the wizard asks.
     /// </summary>
     public class CopyDiscountDialog : Window
     {
@@ -55,6 +55,7 @@ namespace ObbeLor
         {
             Button button = new Button { Content = text, Margin = new Thickness(4, 8, 0, 0), MinWidth = 75 };
             button.SetBinding(Button.CommandProperty, new Binding(command));
+            button.SetBinding(VisibilityProperty, new Binding("CurrentStep." + command.Replace("Command", "Visibility")));
             panel.Children.Add(button);
         }
     }
