@@ -104,14 +104,20 @@ namespace ZALDETIA.SchedulerNET
             }
         }
 
-        /// <summary>Takes the work orders out of the shipment's groups (in memory), dropping a group left with none, so that
-        /// they can be added again.</summary>
+        /// <summary>Takes the work orders out of the shipment's groups (in memory), with what AddWorkOrders added for them to a
+        /// split group's quantity and to the quantity loaded, dropping a group left with none, so that they can be added again.</summary>
         public virtual void RemoveWorkOrderFromExistWorkOrderGroup(Shipment Shipment, WorkOrderList WorkOrders)
         {
             foreach (WorkOrder order in WorkOrders)
                 foreach (WorkOrderGroup group in Shipment.WorkOrderGroups.ToList())
-                    if (group.WorkOrders.RemoveAll(o => o.WorkOrderID == order.WorkOrderID) > 0 && group.WorkOrders.Count == 0)
-                        Shipment.WorkOrderGroups.Remove(group);
+                    foreach (WorkOrder held in group.WorkOrders.FindAll(o => o.WorkOrderID == order.WorkOrderID))
+                    {
+                        double quantity = held.SplitFlag ? held.WorkOrderQty : held.Quantity;
+                        group.Quantity -= group.SplitFlag ? quantity : 0;
+                        group.QuantityLoaded -= held.IsLoaded ? quantity : 0;
+                        if (group.WorkOrders.Remove(held) && group.WorkOrders.Count == 0)
+                            Shipment.WorkOrderGroups.Remove(group);
+                    }
         }
 
         /// <summary>Saves the shipment (ID 0: adds it, and it takes its new ID) with its picked trailer's ID (0 for a typed-in one)

@@ -66,6 +66,42 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
             {
                 return new System.Data.SqlClient.SqlConnection();
             }
+
+            public Shipment Stored;
+
+            public override ShipmentList GetShipments(List<int> ShipmentIDs, System.Data.SqlClient.SqlConnection Connection)
+            {
+                return new ShipmentList { Stored };
+            }
+
+            public override WorkOrder GetWorkOrderByWorkOrderID(int WorkOrderID, System.Data.SqlClient.SqlConnection Connection)
+            {
+                return new WorkOrder { WorkOrderID = WorkOrderID };
+            }
+
+            public override void AddBackOrderReasonToWorkOrders(WorkOrder WorkOrder, int ShipmentID)
+            {
+            }
+
+            public override int GetClientDropNumber(Guid QuoteID, Guid ClientID)
+            {
+                return -1;
+            }
+
+            public override void AddSmartWOGroup(WorkOrderGroup Group, System.Data.SqlClient.SqlConnection Connection)
+            {
+                Loads.Add("group " + Group.Quantity + " loaded " + Group.QuantityLoaded);
+            }
+
+            public override DataSet LoadAllBackOrderReasons()
+            {
+                return new DataSet();
+            }
+
+            public override int UpdateShipmentStatus(System.Data.SqlClient.SqlConnection Connection, int ShipmentID)
+            {
+                return 0;
+            }
         }
 
         /// <summary>A scheduler configuration read from an encrypted file with no settings of its own.</summary>
@@ -167,6 +203,36 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
 
             Assert.Equal(4, group.QuantityLoaded);
             Assert.Equal(new[] { "A True", "A True", "B True" }, data.Loads);
+        }
+
+        /// <summary>
+        /// A work order of a split line dropped on the shipment that already holds it is taken out of its group and added
+        /// again: the group's quantity and quantity loaded count it once (its quantity stayed on the group when it was taken out).
+        /// </summary>
+        [Fact]
+        public void AWorkOrderDroppedAgainOnItsShipmentCountsOnceInItsSplitGroup()
+        {
+            Guid line = Guid.NewGuid();
+            Shipment shipment = new Shipment { ID = 3, ShipmentNumber = 7 };
+            WorkOrderGroup group = new WorkOrderGroup { ID = Guid.NewGuid(), LineItemID = line, SplitFlag = true, Quantity = 3, QuantityLoaded = 2 };
+            group.WorkOrders.Add(new WorkOrder { WorkOrderID = 1, LineItemID = line, SplitFlag = true, WorkOrderQty = 2, IsLoaded = true });
+            group.WorkOrders.Add(new WorkOrder { WorkOrderID = 2, LineItemID = line, SplitFlag = true, WorkOrderQty = 1 });
+            shipment.WorkOrderGroups.Add(group);
+            EditorData data = new EditorData { Stored = shipment };
+            clsApplicationObject application = new clsApplicationObject { User = new clsUser { UserName = "planner", SecurityXML = "<ZALDETIASecurity><MPShpEditShip Value=\"1\" /></ZALDETIASecurity>" } };
+            SchedulerConfiguration configuration = Configuration();
+            data.Initialize("", "", "", Guid.Empty, configuration, application.User, "");
+            using (FormAddEditShipment form = new FormAddEditShipment(application, data, configuration, shipment, true))
+            {
+                form.Show();
+                AddEditShipmentControl editor = (AddEditShipmentControl)form.Controls.Find("addEditShipmentControl1", true)[0];
+                editor.OnRefreshShipment += delegate { };
+                WorkOrderList dropped = new WorkOrderList { new WorkOrder { WorkOrderID = 1, LineItemID = line, SplitFlag = true, WorkOrderQty = 2, IsLoaded = true } };
+                DragEventArgs drop = new DragEventArgs(new DataObject(dropped), 0, 0, 0, DragDropEffects.All, DragDropEffects.Move);
+                MessageBoxCloser.Answer(() => typeof(AddEditShipmentControl).GetMethod("lvWorkOrderGroups_DragDrop", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(editor, new object[] { null, drop }), dialog => DialogResult.Yes);
+            }
+
+            Assert.Equal(new[] { "group 3 loaded 2" }, data.Loads);
         }
 
         /// <summary>
