@@ -142,6 +142,30 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
         }
 
         /// <summary>
+        /// A group whose window count no one has set yet shows it from its work orders as the editor works it out when orders
+        /// are added: a split group's orders' counts added up, an unsplit line's count (per unit) times its quantity.
+        /// </summary>
+        [Fact]
+        public void AGroupsWindowCountIsAnUnsplitLinesCountTimesItsQuantity()
+        {
+            Shipment shipment = new Shipment();
+            WorkOrderGroup line = new WorkOrderGroup { ID = Guid.NewGuid(), WorkOrderGroupNumber = "5001", Quantity = 3 };
+            line.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "5001", WindowCount = 2, Quantity = 3 });
+            WorkOrderGroup split = new WorkOrderGroup { ID = Guid.NewGuid(), WorkOrderGroupNumber = "5002", Quantity = 3, SplitFlag = true };
+            split.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "5002-1", WindowCount = 2, WorkOrderQty = 2, SplitFlag = true });
+            split.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "5002-2", WindowCount = 1, WorkOrderQty = 1, SplitFlag = true });
+            shipment.WorkOrderGroups.AddRange(new[] { line, split });
+            clsApplicationObject application = new clsApplicationObject { User = new clsUser { UserName = "planner" } };
+            using (FormAddEditShipment form = new FormAddEditShipment(application, new EditorData(), Configuration(), shipment, true))
+            {
+                form.Show();
+                ListView groups = (ListView)form.Controls.Find("lvWorkOrderGroups", true)[0];
+
+                Assert.Equal(new[] { "6", "3" }, groups.Items.Cast<ListViewItem>().Select(i => i.SubItems[6].Text));
+            }
+        }
+
+        /// <summary>
         /// A new packaging type on a group takes the old packaging's weight out of each work order's total and puts the new one's
         /// in (per unit, times the quantity), and the details tab flags the load once it passes the trailer's capacity.
         /// </summary>

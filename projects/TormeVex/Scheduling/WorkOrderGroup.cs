@@ -4,7 +4,8 @@ namespace TormeVex.Scheduling
 {
     /// <summary>
     /// The work orders of one drop loaded together on a shipment, with the quantities planned,
-    /// loaded and manufactured. TotalWindowCount adds up the orders' window counts.
+    /// loaded and manufactured. TotalWindowCount, unless set, works it out from the orders as 013's shipment editor
+    /// does: a split group's orders' window counts added up, an unsplit line's count (per unit) times its quantity.
     /// </summary>
     public class WorkOrderGroup : BaseSerialization
     {
@@ -41,8 +42,8 @@ namespace TormeVex.Scheduling
                     return m_iTotalWindowCount.Value;
                 int total = 0;
                 foreach (WorkOrder order in WorkOrders)
-                    total += order.WindowCount;
-                return total;
+                    total = order.SplitFlag ? total + order.WindowCount : order.WindowCount;
+                return SplitFlag ? total : total * Convert.ToInt32(Quantity);
             }
         }
 
