@@ -19,6 +19,8 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
         private readonly CallMenuTypes m_eCallMenuType;
         private readonly TextBox txtSearch = new TextBox();
         private readonly ComboBox cboLocation = new ComboBox();
+        /// <summary>The location (branch name) the caller opened the search at; chosen once the locations are read.</summary>
+        private readonly string m_sSelectedLocation;
         private readonly Button btnSearch = new Button();
         private readonly ListView lvItems = new ListView();
         private readonly Button btnOK = new Button();
@@ -39,9 +41,8 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
             m_eCallMenuType = CallMenuType;
             this.SelectedVendor = SelectedVendor ?? string.Empty;
             SelectedItemMasterIDs = new List<int>();
+            m_sSelectedLocation = SelectedLocation;
             BuildLayout();
-            if (!string.IsNullOrEmpty(SelectedLocation))
-                cboLocation.Text = SelectedLocation;
         }
 
         public string SelectedVendor { get; private set; }
@@ -103,6 +104,8 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
                 cboLocation.DisplayMember = branches.Columns.Contains("Name") ? "Name" : branches.Columns[Math.Min(1, branches.Columns.Count - 1)].ColumnName;
                 cboLocation.ValueMember = branches.Columns[0].ColumnName;
                 cboLocation.DataSource = branches;
+                if (!string.IsNullOrEmpty(m_sSelectedLocation))
+                    cboLocation.Text = m_sSelectedLocation;
             }
             catch (Exception ex)
             {
