@@ -64,8 +64,10 @@ namespace ZALDETIA.SchedulerNET
         {
             try
             {
-                View.ID = Convert.ToInt32(Scalar("SaveView", "@ViewID", View.ID, "@Name", View.Name, "@Description", View.Description, "@ViewType", (int)View.ViewType,
-                    "@DataType", (int)View.DataType, "@SecurityPermission", View.SecurityPermission, "@Definition", ((BaseView)View).GetDefinition()));
+                // A new view is saved again once it has its ID, so that the definition it is read back from holds it.
+                for (int pass = View.ID == 0 ? 2 : 1; pass > 0; pass--)
+                    View.ID = Convert.ToInt32(Scalar("SaveView", "@ViewID", View.ID, "@Name", View.Name, "@Description", View.Description, "@ViewType", (int)View.ViewType,
+                        "@DataType", (int)View.DataType, "@SecurityPermission", View.SecurityPermission, "@Definition", ((BaseView)View).GetDefinition()));
                 Execute("DeleteItemsToUsers", "@ItemID", View.ID, "@ItemType", (int)ItemType.View);
                 foreach (ItemsToUser user in Users ?? new ItemsToUserList())
                     Execute("SaveItemToUser", "@ItemID", View.ID, "@ItemType", (int)ItemType.View, "@UserID", user.UserId);

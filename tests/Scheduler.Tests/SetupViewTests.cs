@@ -13,10 +13,34 @@ namespace ZALDETIA.SchedulerNET.Tests
     {
         public List<IView> SavedViews = new List<IView>();
 
+        /// <summary>The definitions SaveView stored; a new view (@ViewID 0) is given ID 41.</summary>
+        public List<string> SavedDefinitions = new List<string>();
+
         public override bool SaveView(IView View, ItemsToUserList Users)
         {
             SavedViews.Add(View);
-            return true;
+            return base.SaveView(View, Users);
+        }
+
+        protected override object Scalar(string procedure, params object[] parameters)
+        {
+            if (procedure != "SaveView")
+                return base.Scalar(procedure, parameters);
+            SavedDefinitions.Add((string)parameters[13]);
+            return (int)parameters[1] == 0 ? 41 : parameters[1];
+        }
+
+        protected override int Execute(string procedure, params object[] parameters)
+        {
+            return procedure == "DeleteItemsToUsers" || procedure == "SaveItemToUser" ? 0 : base.Execute(procedure, parameters);
+        }
+
+        /// <summary>The view read back as GetView reads it, from the definition saved last.</summary>
+        public IView SavedViewReadBack()
+        {
+            Procedures["GetView"] = Table("Definition");
+            Procedures["GetView"].Rows.Add(SavedDefinitions.Last());
+            return GetView("41");
         }
     }
 
@@ -25,14 +49,19 @@ namespace ZALDETIA.SchedulerNET.Tests
     {
         private FormSetupView OpenSetupView(params ViewField[] fields)
         {
-            foreach (string procedure in new[] { "GetAllUsersByItemID", "GetWorkOrderImageFields", "GetSchedulerViewFields", "GetAssemblyInstructionViewFields",
-                "GetPartInstructionViewFields", "LoadPurchasedPartViewFields", "GetCustomQuoteHeaderViewFields", "GetCustomLineItemExtraDataViewFields" })
-                m_oData.Procedures[procedure] = ScreenData.Table();
+            AnswerFieldLists();
             BaseView view = new BaseView { ID = 9, Name = "Late orders", DataType = ViewDataType.View };
             view.Fields.AddRange(fields);
             FormSetupView setup = new FormSetupView(view, m_oData, null, false, ViewTypes.WorkOrder);
             setup.Show();
             return setup;
+        }
+
+        private void AnswerFieldLists()
+        {
+            foreach (string procedure in new[] { "GetAllUsersByItemID", "GetWorkOrderImageFields", "GetSchedulerViewFields", "GetAssemblyInstructionViewFields",
+                "GetPartInstructionViewFields", "LoadPurchasedPartViewFields", "GetCustomQuoteHeaderViewFields", "GetCustomLineItemExtraDataViewFields" })
+                m_oData.Procedures[procedure] = ScreenData.Table();
         }
 
         [Fact]
@@ -48,6 +77,38 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal(new[] { "Route", "Client", "Work Order" }, saved.Fields.Select(f => f.Name));
             Assert.Equal(new[] { 0, 1, 2 }, saved.Fields.Select(f => f.FieldIndexInView));
             Assert.Equal(WorkOrderViewFilterType.OuterJoin, saved.FilterType);
+        }
+
+        [Fact]
+        public void AViewSavedInTheSetupIsReadBackWithItsOptimizationAndIndexedViewChoices()
+        {
+            using (FormSetupView setup = OpenSetupView(new ViewField { Name = "Work Order", DBTable = ViewFieldDBTable.WorkOrders, FieldType = ViewFieldType.WorkOrder }))
+            {
+                Find<ComboBox>(setup, "ComboBoxOptimizationMethod").SelectedIndex = (int)ViewOptimizationMethod.SmallResultSet;
+                Find<CheckBox>(setup, "chkUseIndexedView").Checked = false;
+                Find<Button>(setup, "buttonOK").PerformClick();
+            }
+
+            using (FormSetupView setup = new FormSetupView(m_oData.SavedViewReadBack(), m_oData, null, false, ViewTypes.WorkOrder))
+            {
+                setup.Show();
+                Assert.Equal((int)ViewOptimizationMethod.SmallResultSet, Find<ComboBox>(setup, "ComboBoxOptimizationMethod").SelectedIndex);
+                Assert.False(Find<CheckBox>(setup, "chkUseIndexedView").Checked);
+            }
+        }
+
+        [Fact]
+        public void ANewViewSavedInTheSetupIsReadBackUnderTheIDItWasGiven()
+        {
+            AnswerFieldLists();
+            using (FormSetupView setup = new FormSetupView(null, m_oData, null, false, ViewTypes.WorkOrder))
+            {
+                setup.Show();
+                Find<TextBox>(setup, "textBoxName").Text = "Rush orders";
+                Find<Button>(setup, "buttonOK").PerformClick();
+            }
+
+            Assert.Equal(41, m_oData.SavedViewReadBack().ID);
         }
 
         [Fact]

@@ -191,6 +191,8 @@ namespace ZALDETIA.View
             writer.WriteElementString("SearchFilter", SearchFilter.ToString());
             writer.WriteElementString("SecurityPermission", SecurityPermission ?? string.Empty);
             writer.WriteElementString("ServerViewName", ServerViewName ?? string.Empty);
+            writer.WriteElementString("OptimizationMethod", ((int)OptimizationMethod).ToString(CultureInfo.InvariantCulture));
+            writer.WriteElementString("IgnoreIndexedView", IgnoreIndexedView.ToString());
 
             writer.WriteStartElement("fields");
             foreach (ViewField field in Fields)
@@ -310,6 +312,8 @@ namespace ZALDETIA.View
                 SearchFilter = text("SearchFilter") == bool.TrueString;
                 SecurityPermission = text("SecurityPermission");
                 ServerViewName = text("ServerViewName");
+                OptimizationMethod = (ViewOptimizationMethod)number("OptimizationMethod");
+                IgnoreIndexedView = text("IgnoreIndexedView") == bool.TrueString;
 
                 Fields = new List<ViewField>();
                 foreach (XmlNode fieldNode in Node.SelectNodes("fields/field"))
