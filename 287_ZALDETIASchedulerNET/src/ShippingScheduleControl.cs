@@ -413,10 +413,10 @@ namespace ZALDETIA.SchedulerNET
 
 				if ((oView != null))
 				{
-					// A stored view is kept only if it is private, and then dropped again when the
-					// user lacks the security right and the view has no data type.
-					if ((oView.ViewType != ViewTypes.PRIVATE) ||
-						(!bCanViewPrivateViews && oView.DataType == ViewDataType.NONE))
+					// A stored view is kept only if it is a scheduler view, and then dropped again when
+					// the user lacks the security right and the view is of orders' data.
+					if ((oView.ViewType != ViewTypes.SchedulerView) ||
+						(!bCanViewPrivateViews && oView.DataType == ViewDataType.Orders))
 					{
 						oView = null;
 					}

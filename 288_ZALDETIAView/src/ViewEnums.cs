@@ -235,7 +235,6 @@ namespace ZALDETIA.View
         Data = 1,
         Both = 2,
         ScheduleView,
-        NONE,
         Orders,
     }
 
@@ -453,7 +452,6 @@ namespace ZALDETIA.View
         Default = 10,
         SchedulerView = 11,
         ALL = 12,
-        PRIVATE = 13,
     }
 
     /// <summary>

@@ -38,6 +38,31 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void TheShippingScheduleOpensOnTheViewItShowedLast()
+        {
+            string preferences = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(typeof(ShippingScheduleControl).Assembly.Location), "ManageOrder.xml");
+            ZALDETIA.View.BaseView view = new ZALDETIA.View.BaseView { ID = 7, Name = "Rush orders", ViewType = ZALDETIA.View.ViewTypes.SchedulerView };
+            view.Fields.Add(new ZALDETIA.View.ViewField { Name = "Work Order", BackendName = "WorkOrderNumber" });
+            m_oData.Procedures["GetViewByName"] = ScreenData.Table("Definition");
+            m_oData.Procedures["GetViewByName"].Rows.Add(view.GetDefinition());
+            m_oData.Procedures["GetOrdersWithStatusFiltered"] = ScreenData.Table("WorkOrderNumber");
+            m_oData.Procedures["LoadSearchFilter"] = ScreenData.Table("Serialization");
+            System.IO.File.Delete(preferences);
+            System.IO.File.WriteAllText(preferences, "<ManageOrderPreferences><view><id>7</id><name>Rush orders</name></view></ManageOrderPreferences>");
+            try
+            {
+                Form schedule = (Form)m_oWindow.OpenScreen("Shipping/Shipping Schedule");
+                schedule.Hide();
+                Assert.Equal("Rush orders", Find<ShippingScheduleControl>(schedule, "shippingScheduleControl1").View.Name);
+                schedule.Dispose();
+            }
+            finally
+            {
+                System.IO.File.Delete(preferences);
+            }
+        }
+
+        [Fact]
         public void TheShippingSchedulesFilterDialogKeepsAClauseWhoseQuotedValueHoldsAComma()
         {
             m_oData.Procedures["GetOrdersWithStatusFiltered"] = ScreenData.Table("WorkOrderNumber");
