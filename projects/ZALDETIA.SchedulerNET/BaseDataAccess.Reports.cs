@@ -18,7 +18,7 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>The status report's rows, one per sales order, of the clients and statuses, created in the range
-        /// (ordered in the range unless its dates are DateTime.MinValue).</summary>
+        /// (ordered in the range unless its dates are DateTime.MinValue); each range runs from its first day's start to its last day's end.</summary>
         public virtual DataSet StatusReportSearchOnQuote(List<int> Statuses, List<Guid> ClientIDs, DateTime CreationStart, DateTime CreationEnd, DateTime OrderDateStart, DateTime OrderDateEnd)
         {
             return StatusReportSearch("StatusReportSearchOnQuote", Statuses, ClientIDs, CreationStart, CreationEnd, OrderDateStart, OrderDateEnd);
@@ -33,9 +33,9 @@ namespace ZALDETIA.SchedulerNET
         private DataSet StatusReportSearch(string Procedure, List<int> Statuses, List<Guid> ClientIDs, DateTime CreationStart, DateTime CreationEnd, DateTime OrderDateStart, DateTime OrderDateEnd)
         {
             return QuerySet(Procedure, "@Statuses", string.Join(",", Statuses), "@ClientIDs", string.Join(",", ClientIDs),
-                "@CreationStart", CreationStart.Date, "@CreationEnd", CreationEnd.Date,
+                "@CreationStart", CreationStart.Date, "@CreationEnd", CreationEnd.Date.AddDays(1).AddSeconds(-1),
                 "@OrderDateStart", OrderDateStart == DateTime.MinValue ? (object)null : OrderDateStart.Date,
-                "@OrderDateEnd", OrderDateEnd == DateTime.MinValue ? (object)null : OrderDateEnd.Date);
+                "@OrderDateEnd", OrderDateEnd == DateTime.MinValue ? (object)null : OrderDateEnd.Date.AddDays(1).AddSeconds(-1));
         }
 
         /// <summary>The client's billing address (an empty one, of the client, when it has none).</summary>

@@ -1,3 +1,5 @@
+using System;
+using System.Data;
 using System.Linq;
 using System.Windows.Forms;
 using TormeVex.Scheduling;
@@ -18,6 +20,51 @@ namespace ZALDETIA.SchedulerNET.Tests
                 statuses.SetSelected(statuses.Items.IndexOf("Hold"), true);
 
                 Assert.Equal(new[] { (int)ScheduledStatus.Scheduled, (int)ScheduledStatus.Hold }, control.SelectedStatuses);
+            }
+        }
+
+        /// <summary>The server's procedures take a range of times, as 013's drop ETA hands GetDropETAPerWOG a day from 00:00:00 to 23:59:59.</summary>
+        private class OrdersByCreation : RecordingDataAccess
+        {
+            public static readonly DateTime Created = new DateTime(2026, 4, 30, 14, 0, 0);
+
+            protected override DataTable Query(string procedure, params object[] parameters)
+            {
+                DataTable clients = new DataTable();
+                clients.Columns.Add("ClientID", typeof(Guid));
+                clients.Columns.Add("ClientName");
+                clients.Rows.Add(Guid.NewGuid(), "Harbor Homes");
+                return clients;
+            }
+
+            protected override DataSet QuerySet(string procedure, params object[] parameters)
+            {
+                DataTable orders = new DataTable();
+                foreach (string column in new[] { "workorder", "QuoteNumber", "MasterNumber", "Linenumber", "ShipDate", "ProjectName", "QuoteName", "Quantity", "QTYShipped", "DescriptionComp" })
+                    orders.Columns.Add(column, typeof(object));
+                DateTime start = (DateTime)parameters[Array.IndexOf(parameters, "@CreationStart") + 1], end = (DateTime)parameters[Array.IndexOf(parameters, "@CreationEnd") + 1];
+                if (start <= Created && Created <= end)
+                    orders.Rows.Add("3001 1of1");
+                DataSet set = new DataSet();
+                set.Tables.Add(orders);
+                return set;
+            }
+        }
+
+        [Fact]
+        public void TheStatusReportFindsAnOrderCreatedOnTheLastDayOfItsRange()
+        {
+            OrdersByCreation data = new OrdersByCreation();
+            data.Initialize("", "", "", Guid.Empty, RecordingDataAccess.Configured("").SchedulerConfiguration, null, "");
+            using (FormStatusReport report = new FormStatusReport(data, null))
+            {
+                report.Show();
+                ((DateTimePicker)report.Controls.Find("dateCreationStart", true).Single()).Value = new DateTime(2026, 4, 1);
+                ((DateTimePicker)report.Controls.Find("dateCreationEnd", true).Single()).Value = new DateTime(2026, 4, 30);
+                ((ListView)report.Controls.Find("listViewClients", true).Single()).Items[0].Checked = true;
+                ((Button)report.Controls.Find("btnSearch", true).Single()).PerformClick();
+
+                Assert.Equal("3001 1of1", ((ListView)report.Controls.Find("listViewResults", true).Single()).Items.Cast<ListViewItem>().Single().Text);
             }
         }
     }
