@@ -17,6 +17,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         {
             public readonly Dictionary<SimpleRuleTypes, RuleDefinitionList> Rules = new Dictionary<SimpleRuleTypes, RuleDefinitionList>();
             public readonly Dictionary<int, string> Scripts = new Dictionary<int, string>();
+            public readonly Dictionary<SimpleRuleTypes, List<RuleDefinitionList>> BomRules = new Dictionary<SimpleRuleTypes, List<RuleDefinitionList>>();
             public RuleSupportRecords Support = new RuleSupportRecords { PriceMods = new PriceModList() };
             public string StandardPKVersion = "3.5.1020.0";
 
@@ -34,7 +35,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
                     case "UseDynamicNFRCRatings": args[0] = false; result = false; break;
                     case "GetTemplateSettings": result = new TemplateSettings(); break;
                     case "GetFullRules" when ((System.Reflection.MethodInfo)call.MethodBase).ReturnType == typeof(List<RuleDefinitionList>):
-                        result = new List<RuleDefinitionList>();
+                        result = BomRules.TryGetValue((SimpleRuleTypes)args[0], out List<RuleDefinitionList> bom) ? bom : new List<RuleDefinitionList>();
                         break;
                     case "GetFullRules":
                         RuleDefinitionList rules;

@@ -44,6 +44,88 @@ Public MustInherit Class NonCS_BillOfMaterials
         Return Value.ToString(Globalization.CultureInfo.InvariantCulture)
     End Function
 
+    ''' <summary>The rule a generated value rule runs for a standard PK later than 2.0.1006: its unit, targets and lookup table, as CSRuleVariableValue is handed it.</summary>
+    Public Class BOMRule
+        Public Property Window As AWindow
+        Public Property Wrapping As AVSAWrapping
+        Public Property GrilleApp As AGrilleApp
+        Public Property Mull As Mull
+        Public Property RuleID As Integer
+        Public Property AssemblyID As Integer
+        Public Property AssemblyInstructionID As Integer
+        Public Property PartID As Integer
+        Public Property PartInstructionID As Integer
+        Public Property RoutingCodeID As Integer
+        Public Property LookupID As Integer
+        Public Property LookupTableID As Integer
+        Public Property LookupName As String
+
+        ''' <summary>The rule's IDs (3.5.1015 and later); the lookup of the rule before goes, as the earlier form's Clear(False) before its assignments.</summary>
+        Public Sub SetMainProperties(ByVal RuleID As Integer, ByVal AssemblyID As Integer, ByVal AssemblyInstructionID As Integer, ByVal PartID As Integer, ByVal PartInstructionID As Integer, ByVal RoutingCodeID As Integer)
+            Me.RuleID = RuleID
+            Me.AssemblyID = AssemblyID
+            Me.AssemblyInstructionID = AssemblyInstructionID
+            Me.PartID = PartID
+            Me.PartInstructionID = PartInstructionID
+            Me.RoutingCodeID = RoutingCodeID
+            SetLookupProperties(0, 0, Nothing)
+        End Sub
+
+        Public Sub SetLookupProperties(ByVal LookupID As Integer, ByVal LookupTableID As Integer, ByVal LookupName As String)
+            Me.LookupID = LookupID
+            Me.LookupTableID = LookupTableID
+            Me.LookupName = LookupName
+        End Sub
+    End Class
+
+    ''' <summary>What a BOM rule did, as its history entry tells (the numbers of 257's copy).</summary>
+    Protected Enum BomHistoryActions
+        NoAction = 0
+        SetValue
+        Multiply
+        Divide
+        Add
+        Subtract
+        Suffix
+        Prefix
+        Hide
+        Show
+    End Enum
+
+    ''' <summary>What a BOM rule worked on (the numbers of 257's copy; the warehouse location last).</summary>
+    Protected Enum BomHistoryTargets
+        NoTarget = 0
+        Assembly
+        Instruction
+        Part
+        PartInstruction
+        PartCode
+        RoutingCode
+        WarehouseLocation
+    End Enum
+
+    ''' <summary>The value a generated rule reads of a rule variable (a question's answer): its own, unless the PK overrides it for the rule.</summary>
+    Protected Overridable Function CSRuleVariableValue(ByVal oRule As BOMRule, ByVal oVar As RuleVariable) As String
+        Return oVar.Value
+    End Function
+
+    ''' <summary>
+    ''' Records in the status log, in debug mode as 257's copy records it, what a rule did: the rule, the value or
+    ''' filtering it produced, its assembly, instruction, part and routing code (-1 where none), and what it took.
+    ''' </summary>
+    Protected Sub AddHistoryLogEntryStandardValueRule(ByVal ruleID As Integer, ByVal returnValue As String, ByVal assemblyID As String, ByVal instructionID As String, ByVal partID As String, ByVal routingCodeID As String, ByVal action As BomHistoryActions, ByVal target As BomHistoryTargets, ByVal value As String)
+        AddHistoryLogEntry(ruleID, returnValue, assemblyID, instructionID, partID, routingCodeID, action, target, value)
+    End Sub
+    Protected Sub AddHistoryLogEntryLookupTableRule(ByVal ruleID As Integer, ByVal returnValue As String, ByVal assemblyID As String, ByVal instructionID As String, ByVal partID As String, ByVal routingCodeID As String, ByVal action As BomHistoryActions, ByVal target As BomHistoryTargets, ByVal lookupName As String)
+        AddHistoryLogEntry(ruleID, returnValue, assemblyID, instructionID, partID, routingCodeID, action, target, lookupName)
+    End Sub
+    Protected Sub AddHistoryLogEntryFilterRule(ByVal ruleID As Integer, ByVal returnValue As String, ByVal assemblyID As String, ByVal instructionID As String, ByVal partID As String, ByVal routingCodeID As String, ByVal action As BomHistoryActions, ByVal target As BomHistoryTargets)
+        AddHistoryLogEntry(ruleID, returnValue, assemblyID, instructionID, partID, routingCodeID, action, target, String.Empty)
+    End Sub
+    Private Sub AddHistoryLogEntry(ByVal ruleID As Integer, ByVal returnValue As String, ByVal assemblyID As String, ByVal instructionID As String, ByVal partID As String, ByVal routingCodeID As String, ByVal action As BomHistoryActions, ByVal target As BomHistoryTargets, ByVal description As String)
+        If DebugMode Then StatusLogging.WriteSimpleLogMessage(String.Format("<BOMScriptHistory> Rule {0}: {1} {2} (assembly {3}, instruction {4}, part {5}, routing code {6}) {7}: {8}", ruleID, action, target, assemblyID, instructionID, partID, routingCodeID, description, returnValue))
+    End Sub
+
     Protected Overridable Function CustomBOMValue(FunctionName As String, Params As CustomBOMValueParam) As String
         Return String.Empty
     End Function
