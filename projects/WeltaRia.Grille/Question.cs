@@ -114,14 +114,10 @@ namespace WeltaRia
 
         public bool RequireAllUnitsInWindowSetSelected { get; set; }
 
-        /// <summary>Answers the question with its default answer; with applyUnansweredAnswer an unanswered question takes the first visible answer when it has no default.</summary>
-        public void SetDefaultAnswer(bool applyUnansweredAnswer = false)
+        /// <summary>Answers the question with its default answer, unless the settings apply "unanswered" instead of default answers.</summary>
+        public void SetDefaultAnswer(bool applyUnansweredInsteadOfDefaultAnswer = false)
         {
-            Answer answer = string.IsNullOrEmpty(DefaultAnswer) ? null : Answers.Find(a => a.BackendName == DefaultAnswer);
-            if (answer == null && applyUnansweredAnswer && CurrentAnswer == null)
-            {
-                answer = Answers.Find(a => a.Visible);
-            }
+            Answer answer = string.IsNullOrEmpty(DefaultAnswer) || applyUnansweredInsteadOfDefaultAnswer ? null : Answers.Find(a => a.BackendName == DefaultAnswer);
             if (answer != null)
             {
                 CurrentAnswer = answer;

@@ -160,6 +160,20 @@ public class LocalDataAccessTests : IDisposable
     }
 
     [Fact]
+    public void WithUnansweredInsteadOfDefaultAnswersAWindowSetsQuestionIsLeftUnanswered()
+    {
+        new TormeVex.Security.Encryption().Encrypt("<configurator><config ApplyUnansweredInsteadOfDefaultAnswer=\"true\" /></configurator>",
+            Path.Combine(m_sDir, "configurator.config.enc"));
+        File.WriteAllText(Path.Combine(m_sDir, "configuratorIP.config"), "<configurator><config /></configurator>");
+        using (LocalDataAccess data = Open())
+        {
+            Question mulling = Assert.Single(((AWindowset)data.GetWindowSet(7)).LayoutQuestions);
+            Assert.Equal("SIDE", mulling.DefaultAnswer);
+            Assert.Null(mulling.CurrentAnswer);
+        }
+    }
+
+    [Fact]
     public void AWindowSetReadAgainFromTheCacheKeepsItsOwnAnswersAndUnits()
     {
         using (LocalDataAccess data = Open())
