@@ -70,6 +70,12 @@ namespace WeltaRia.Data
         WindquestTransomHalfCircleBasePrices_IPD,
         WinWidth,
         WOW,
-        Main_With_Oversized
+        Main_With_Oversized,
+        // The editor's pricing variables' and dimensional lookups' dimensions (271's generator writes their names)
+        OverallRoughOpening,
+        WindowGroup,
+        SubUnit,
+        WindowSet,
+        OverallUnit
     }
 }

@@ -125,6 +125,63 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.Equal("Sizes 1: 36 x 48", SizeTable.Last);
         }
 
+        [Fact]
+        public void AnOverallPricingVariableIsCalculatedOnTheCommonsOverallDimensions()
+        {
+            var overall = new WeltaRia.QuestionGroup { BackendName = "Overall Dimensions" };
+            foreach (var size in new[] { ("Overall Rough Opening Width", 40.5f), ("Overall Rough Opening Height", 50.5f), ("Overall Frame Width", 40f), ("Overall Frame Height", 50f) })
+                overall.Questions.Add(new WeltaRia.Question { BackendName = size.Item1, CurrentFloatValue = size.Item2 });
+            Action<VSACommon, AWindow> withOverall = (common, unit) => common.WrappingQuestionGroups = new QuestionGroupList { overall };
+
+            Assert.Equal("2045.25", Priced(Loaded(Generated(AreaOf(CustomCalculationDimensions.OverallRoughOpening)), "PK135AreaRO"), "White", false, 35.5f, 47.25f, withOverall));
+            Assert.Equal("2000", Priced(Loaded(Generated(AreaOf(CustomCalculationDimensions.OverallUnit)), "PK135AreaOverallUnit"), "White", false, 35.5f, 47.25f, withOverall));
+        }
+
+        [Fact]
+        public void AWindowGroupPricingVariableIsCalculatedOnTheGroupsWidthAndHeightDimensions()
+        {
+            Action<VSACommon, AWindow> inAGroup = (common, unit) =>
+            {
+                var group = new WindowGroup();
+                group.Dimensions.Add(new WeltaRia.Dimension { MeasurementKind = MeasurementTypes.Width, Value = 72 });
+                group.Dimensions.Add(new WeltaRia.Dimension { MeasurementKind = MeasurementTypes.Height, Value = 60 });
+                common.WindowSets[0].ParentWindowGroup = group;
+            };
+
+            Assert.Equal("4320", Priced(Loaded(Generated(AreaOf(CustomCalculationDimensions.WindowGroup)), "PK135AreaWindowGroup"), "White", true, 35.5f, 47.25f, inAGroup));
+        }
+
+        [Fact]
+        public void ASubUnitPricingVariableIsCalculatedOnEachSubUnitsSize()
+        {
+            var sashLabor = new PriceMod { ID = 1, Name = "Labor", Type = PriceModTypes.PerSash, MaxValue = 100000, Temporary = false };
+            var action = AreaOf(CustomCalculationDimensions.SubUnit);
+            action.TargetPriceMod = sashLabor;
+            Action<VSACommon, AWindow> withASash = (common, unit) =>
+            {
+                // A white direct set sash, as the rule's condition reads the sub-unit's own answers.
+                var sash = (AWindow)typeof(ScriptGeneratorTests).GetMethod("Unit", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { "White" });
+                sash.SubUnitType = WeltaRia.SubUnitTypes.Sash;
+                sash.ParentWindow = unit;
+                sash.Width = 30;
+                sash.Height = 40;
+                unit.SubUnits.Add(sash);
+            };
+
+            Assert.Equal("1200", Priced(Loaded(Generated(action), "PK135AreaSubUnit"), "White", false, 35.5f, 47.25f, withASash));
+        }
+
+        [Fact]
+        public void AUnitsWindowSetLookupLooksUpTheWindowSetsSize()
+        {
+            var table = new RuleLookup { Name = "Sizes", LookupType = RuleLookupTypes.Dimensional, CalcDimension = CustomCalculationDimensions.WindowSet, LookupMethod = RuleDimLookupRoundingOrders.InterpolateThenWidth };
+            var pricing = Loaded(Generated(new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = AreaLabor, Action = SRActions.Set, ValuePricingLookup = table }), "PK135UnitsWindowSetLookup");
+            pricing.DataAccess = (WeltaRia.Data.IDataAccess)new SizeTable().GetTransparentProxy();
+
+            Assert.Equal("3456", Priced(pricing, "White", true, 36f, 48f, (common, unit) => common.WindowSets[0].Width = 72));
+            Assert.EndsWith(": 72 x 48", SizeTable.Last);
+        }
+
         /// <summary>A data access whose dimension price table prices a size at its width by its height, and keeps the table, book and size it was asked for.</summary>
         private class SizeTable : System.Runtime.Remoting.Proxies.RealProxy
         {
@@ -142,6 +199,9 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
                 return new System.Runtime.Remoting.Messaging.ReturnMessage(result, call.Args, call.ArgCount, call.LogicalCallContext, call);
             }
         }
+
+        private static PricingRuleAction AreaOf(CustomCalculationDimensions dimension) => new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = AreaLabor, Action = SRActions.Set,
+            ValuePricingVariable = new CustomCalculation { ID = 1, Name = "Area", Variable = CustomCalculationVariables.Area, Dimension = dimension } };
 
         private static PriceMod AreaLabor => new PriceMod { ID = 1, Name = "Labor", Type = PriceModTypes.Unit, MaxValue = 100000, Temporary = false };
 
@@ -177,7 +237,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         /// <summary>The Labor modifier the pricing gives a common holding one unit of that color, in price book 1; null when it gives none.</summary>
-        private static string Priced(WeltaRia.PKLibrary.NonCS_Pricing pricing, string color, bool inAWindowset = false, float width = 0, float height = 0)
+        private static string Priced(WeltaRia.PKLibrary.NonCS_Pricing pricing, string color, bool inAWindowset = false, float width = 0, float height = 0, Action<VSACommon, AWindow> arrange = null)
         {
             var common = new VSACommon { LibraryObject = new VSALibrary { Quote = new TormeVex.Quotation.clsQuotation { PriceBook = 1 } } };
             var unit = (AWindow)typeof(ScriptGeneratorTests).GetMethod("Unit", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { color });
@@ -188,8 +248,10 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             {
                 var windowset = new AWindowset { Width = width, Height = height };
                 windowset.Windows.Add(unit);
+                unit.ParentWindowset = windowset;
                 common.WindowSets.Add(windowset);
             }
+            arrange?.Invoke(common, unit);
             pricing.Pricing(common);
             return common.PricingModifiers.Cast<TormeVex.NameValue.clsNameValueVisible>().Where(m => m.Name == "Labor").Select(m => m.Value).SingleOrDefault();
         }

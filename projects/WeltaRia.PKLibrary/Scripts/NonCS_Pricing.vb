@@ -295,22 +295,22 @@ Public MustInherit Class NonCS_Pricing
     End Function
 
     ''' <summary>
-    ''' The price of a dimension price table row for the glass's size, or the unit's when no glass
-    ''' is given, in the price book (the data access matches the row), rounding first the dimension
+    ''' The price of a dimension price table row for the dimension set's size (SizeOf), in the price book (the data access matches the row), rounding first the dimension
     ''' RoundFirstBy names when the data access's lookup knows it (else width first, its default).
     ''' </summary>
     Protected Function DimensionalLookup(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, ByVal UseCallSize As Boolean, ByVal RoundFirstBy As RoundFirst, ByVal PriceTable As String, ByVal PriceBookID As Integer) As Single
         Dim fWidth, fHeight As Single
-        SizeOf(SourceUnit, SourceGlass, 0, RoundingDirections.None, fWidth, fHeight)
+        SizeOf(SourceUnit, SourceGlass, Nothing, DimensionSet, 0, RoundingDirections.None, fWidth, fHeight)
         Return LookupBySize(DataAccess, PriceTable, "0", fWidth, fHeight, RoundFirstBy, PriceBookID)
     End Function
 
     ''' <summary>A window set's dimensional lookup, as the generator writes it for a window set's price modifier: the window set, the lookup's arguments, the price book and the data access.</summary>
     Public Class WindowsetPricingDimensionLookupParams
         Public Sub New(ByVal SourceWindowset As AWindowset, ByVal DimensionSet As DimensionSets, ByVal UseCallSize As Boolean, ByVal RoundFirstBy As RoundFirst, ByVal PriceTable As String, ByVal PriceGroup As Integer, ByVal PriceBookID As Integer, ByVal DataAccess As IDataAccess)
-            Me.Windowset = SourceWindowset : Me.RoundFirstBy = RoundFirstBy : Me.PriceTable = PriceTable : Me.PriceGroup = PriceGroup : Me.PriceBookID = PriceBookID : Me.DataAccess = DataAccess
+            Me.Windowset = SourceWindowset : Me.DimensionSet = DimensionSet : Me.RoundFirstBy = RoundFirstBy : Me.PriceTable = PriceTable : Me.PriceGroup = PriceGroup : Me.PriceBookID = PriceBookID : Me.DataAccess = DataAccess
         End Sub
         Public ReadOnly Property Windowset As AWindowset
+        Public ReadOnly Property DimensionSet As DimensionSets
         Public ReadOnly Property RoundFirstBy As RoundFirst
         Public ReadOnly Property PriceTable As String
         Public ReadOnly Property PriceGroup As Integer
@@ -318,9 +318,11 @@ Public MustInherit Class NonCS_Pricing
         Public ReadOnly Property DataAccess As IDataAccess
     End Class
 
-    ''' <summary>The price of a dimension price table row for the window set's size, looked up as a unit's is.</summary>
+    ''' <summary>The price of a dimension price table row for the window set's dimension set's size, looked up as a unit's is.</summary>
     Protected Function DimensionalLookup(ByVal Params As WindowsetPricingDimensionLookupParams) As Single
-        Return LookupBySize(Params.DataAccess, Params.PriceTable, Params.PriceGroup.ToString(), Params.Windowset.Width, Params.Windowset.Height, Params.RoundFirstBy, Params.PriceBookID)
+        Dim fWidth, fHeight As Single
+        SizeOf(Nothing, Nothing, Params.Windowset, Params.DimensionSet, 0, RoundingDirections.None, fWidth, fHeight)
+        Return LookupBySize(Params.DataAccess, Params.PriceTable, Params.PriceGroup.ToString(), fWidth, fHeight, Params.RoundFirstBy, Params.PriceBookID)
     End Function
 
     Private Shared Function LookupBySize(ByVal DataAccess As IDataAccess, ByVal PriceTable As String, ByVal PriceGroup As String, ByVal Width As Single, ByVal Height As Single, ByVal RoundFirstBy As RoundFirst, ByVal PriceBookID As Integer) As Single
@@ -334,62 +336,89 @@ Public MustInherit Class NonCS_Pricing
     End Function
 
     ''' <summary>
-    ''' The area of the glass in the dimension set, or of the unit when no glass is given, in square
-    ''' inches (its width by its height, as DimensionalLookup reads them), rounded as the editor's pricing
+    ''' The area of the dimension set in square inches (its width by its height, as DimensionalLookup reads them), rounded as the editor's pricing
     ''' variable writes its rounding: each size first to the pre-rounding precision in the pre-rounding
     ''' direction, the area then to the post-rounding precision in the post-rounding direction; a precision
     ''' of 0 or the direction None rounds nothing.
     ''' </summary>
-    Protected Function CalculateArea(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, Optional ByVal PrePrecision As Single = 0, Optional ByVal PreDirection As RoundingDirections = RoundingDirections.None, Optional ByVal PostPrecision As Single = 0, Optional ByVal PostDirection As RoundingDirections = RoundingDirections.None) As Single
+    Protected Function CalculateArea(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, Optional ByVal PrePrecision As Single = 0, Optional ByVal PreDirection As RoundingDirections = RoundingDirections.None, Optional ByVal PostPrecision As Single = 0, Optional ByVal PostDirection As RoundingDirections = RoundingDirections.None, Optional ByVal SourceWindowset As AWindowset = Nothing) As Single
         Dim fWidth, fHeight As Single
-        SizeOf(SourceUnit, SourceGlass, PrePrecision, PreDirection, fWidth, fHeight)
+        SizeOf(SourceUnit, SourceGlass, SourceWindowset, DimensionSet, PrePrecision, PreDirection, fWidth, fHeight)
         Return RoundedBy(fWidth * fHeight, PostPrecision, PostDirection)
     End Function
 
-    ''' <summary>The united inches of the glass or the unit (SharedLibrary's width plus height), its sizes and the sum rounded as CalculateArea rounds them.</summary>
-    Protected Function CalculateUnitedInch(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, Optional ByVal PrePrecision As Single = 0, Optional ByVal PreDirection As RoundingDirections = RoundingDirections.None, Optional ByVal PostPrecision As Single = 0, Optional ByVal PostDirection As RoundingDirections = RoundingDirections.None) As Single
+    ''' <summary>The united inches of the dimension set (SharedLibrary's width plus height), its sizes and the sum rounded as CalculateArea rounds them.</summary>
+    Protected Function CalculateUnitedInch(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, Optional ByVal PrePrecision As Single = 0, Optional ByVal PreDirection As RoundingDirections = RoundingDirections.None, Optional ByVal PostPrecision As Single = 0, Optional ByVal PostDirection As RoundingDirections = RoundingDirections.None, Optional ByVal SourceWindowset As AWindowset = Nothing) As Single
         Dim fWidth, fHeight As Single
-        SizeOf(SourceUnit, SourceGlass, PrePrecision, PreDirection, fWidth, fHeight)
+        SizeOf(SourceUnit, SourceGlass, SourceWindowset, DimensionSet, PrePrecision, PreDirection, fWidth, fHeight)
         Return RoundedBy(CSng(SharedLibrary.MathHelpers.CalculateUnitedInch(fWidth, fHeight)), PostPrecision, PostDirection)
     End Function
 
-    ''' <summary>The diagonal of the glass or the unit (SharedLibrary's hypotenuse of its width and height), its sizes and the diagonal rounded as CalculateArea rounds them.</summary>
-    Protected Function CalculateDiagonal(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, Optional ByVal PrePrecision As Single = 0, Optional ByVal PreDirection As RoundingDirections = RoundingDirections.None, Optional ByVal PostPrecision As Single = 0, Optional ByVal PostDirection As RoundingDirections = RoundingDirections.None) As Single
+    ''' <summary>The diagonal of the dimension set (SharedLibrary's hypotenuse of its width and height), its sizes and the diagonal rounded as CalculateArea rounds them.</summary>
+    Protected Function CalculateDiagonal(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, Optional ByVal PrePrecision As Single = 0, Optional ByVal PreDirection As RoundingDirections = RoundingDirections.None, Optional ByVal PostPrecision As Single = 0, Optional ByVal PostDirection As RoundingDirections = RoundingDirections.None, Optional ByVal SourceWindowset As AWindowset = Nothing) As Single
         Dim fWidth, fHeight As Single
-        SizeOf(SourceUnit, SourceGlass, PrePrecision, PreDirection, fWidth, fHeight)
+        SizeOf(SourceUnit, SourceGlass, SourceWindowset, DimensionSet, PrePrecision, PreDirection, fWidth, fHeight)
         Return RoundedBy(CSng(SharedLibrary.MathHelpers.SolvePythagorian(fWidth, fHeight, Double.Epsilon)), PostPrecision, PostDirection)
     End Function
 
-    ''' <summary>A window set's calculation, as the generator writes it for a window set's price modifier: the window set's size, each rounded to the pre-rounding precision in its direction, and the post-rounding.</summary>
+    ''' <summary>A window set's calculation, as the generator writes it for a window set's price modifier: the window set, its dimension set, the pre-rounding and the post-rounding.</summary>
     Public Class WindowsetPricingCalculationParams
         Public Sub New(ByVal SourceWindowset As AWindowset, ByVal DimensionSet As DimensionSets, ByVal PrePrecision As Single, ByVal PreDirection As RoundingDirections, ByVal PostPrecision As Single, ByVal PostDirection As RoundingDirections)
-            Width = RoundedBy(SourceWindowset.Width, PrePrecision, PreDirection) : Height = RoundedBy(SourceWindowset.Height, PrePrecision, PreDirection)
+            Windowset = SourceWindowset : Me.DimensionSet = DimensionSet : Me.PrePrecision = PrePrecision : Me.PreDirection = PreDirection
             Me.PostPrecision = PostPrecision : Me.PostDirection = PostDirection
         End Sub
-        Public ReadOnly Property Width As Single
-        Public ReadOnly Property Height As Single
+        Public ReadOnly Property Windowset As AWindowset
+        Public ReadOnly Property DimensionSet As DimensionSets
+        Public ReadOnly Property PrePrecision As Single
+        Public ReadOnly Property PreDirection As RoundingDirections
         Public ReadOnly Property PostPrecision As Single
         Public ReadOnly Property PostDirection As RoundingDirections
     End Class
 
-    ''' <summary>The window set's area, united inches or diagonal, as a unit's.</summary>
+    ''' <summary>The area, united inches or diagonal of the window set's dimension set, as a unit's.</summary>
     Protected Function CalculateArea(ByVal Params As WindowsetPricingCalculationParams) As Single
-        Return RoundedBy(Params.Width * Params.Height, Params.PostPrecision, Params.PostDirection)
+        Return CalculateArea(Nothing, Nothing, Params.DimensionSet, Params.PrePrecision, Params.PreDirection, Params.PostPrecision, Params.PostDirection, Params.Windowset)
     End Function
     Protected Function CalculateUnitedInch(ByVal Params As WindowsetPricingCalculationParams) As Single
-        Return RoundedBy(CSng(SharedLibrary.MathHelpers.CalculateUnitedInch(Params.Width, Params.Height)), Params.PostPrecision, Params.PostDirection)
+        Return CalculateUnitedInch(Nothing, Nothing, Params.DimensionSet, Params.PrePrecision, Params.PreDirection, Params.PostPrecision, Params.PostDirection, Params.Windowset)
     End Function
     Protected Function CalculateDiagonal(ByVal Params As WindowsetPricingCalculationParams) As Single
-        Return RoundedBy(CSng(SharedLibrary.MathHelpers.SolvePythagorian(Params.Width, Params.Height, Double.Epsilon)), Params.PostPrecision, Params.PostDirection)
+        Return CalculateDiagonal(Nothing, Nothing, Params.DimensionSet, Params.PrePrecision, Params.PreDirection, Params.PostPrecision, Params.PostDirection, Params.Windowset)
     End Function
 
-    ''' <summary>The width and height of the glass, or of the unit when no glass is given, each rounded to the pre-rounding precision in its direction.</summary>
-    Private Shared Sub SizeOf(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal PrePrecision As Single, ByVal PreDirection As RoundingDirections, ByRef Width As Single, ByRef Height As Single)
-        If SourceGlass IsNot Nothing Then
-            Width = SourceGlass.Width : Height = SourceGlass.Height
-        ElseIf SourceUnit IsNot Nothing Then
-            Width = SourceUnit.Width : Height = SourceUnit.Height
-        End If
+    ''' <summary>
+    ''' The width and height of the dimension set, each rounded to the pre-rounding precision in its direction:
+    ''' the overall rough opening's and the overall unit's are the common's "Overall Dimensions" questions (as
+    ''' the description reads them, the unit's the overall frame's), the window group's its width and height
+    ''' dimensions, the window set's its size (of the unit's window set for a unit), the sub-unit's its own;
+    ''' others are the glass's, the unit's when no glass is given, the window set's when neither is. A size
+    ''' the common or the group doesn't hold is 0.
+    ''' </summary>
+    Private Sub SizeOf(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal SourceWindowset As AWindowset, ByVal DimensionSet As DimensionSets, ByVal PrePrecision As Single, ByVal PreDirection As RoundingDirections, ByRef Width As Single, ByRef Height As Single)
+        Dim oUnit As AWindow = SourceUnit
+        Do While oUnit IsNot Nothing AndAlso oUnit.ParentWindow IsNot Nothing
+            oUnit = oUnit.ParentWindow
+        Loop
+        If SourceWindowset Is Nothing AndAlso oUnit IsNot Nothing Then SourceWindowset = oUnit.ParentWindowset
+        Select Case DimensionSet
+            Case DimensionSets.OverallRoughOpening, DimensionSets.OverallUnit
+                Dim sOverall As String = If(DimensionSet = DimensionSets.OverallUnit, "Overall Frame ", "Overall Rough Opening ")
+                Dim oOverall As QuestionGroup = m_Common.WrappingQuestionGroups?("Overall Dimensions")
+                Width = If(oOverall?.Questions(sOverall & "Width")?.CurrentFloatValue, 0) : Height = If(oOverall?.Questions(sOverall & "Height")?.CurrentFloatValue, 0)
+            Case DimensionSets.WindowGroup
+                Dim oGroup As AWindowGroup = If(SourceWindowset IsNot Nothing, SourceWindowset.ParentWindowGroup, m_Common.GetWindowGroup())
+                Width = If(oGroup?.Dimensions.FindByType(MeasurementTypes.Width)?.Value, 0) : Height = If(oGroup?.Dimensions.FindByType(MeasurementTypes.Height)?.Value, 0)
+            Case DimensionSets.WindowSet
+                Width = SourceWindowset.Width : Height = SourceWindowset.Height
+            Case Else
+                If SourceGlass IsNot Nothing AndAlso DimensionSet <> DimensionSets.SubUnit Then
+                    Width = SourceGlass.Width : Height = SourceGlass.Height
+                ElseIf SourceUnit IsNot Nothing Then
+                    Width = SourceUnit.Width : Height = SourceUnit.Height
+                ElseIf SourceWindowset IsNot Nothing Then
+                    Width = SourceWindowset.Width : Height = SourceWindowset.Height
+                End If
+        End Select
         Width = RoundedBy(Width, PrePrecision, PreDirection) : Height = RoundedBy(Height, PrePrecision, PreDirection)
     End Sub
 
