@@ -32,7 +32,8 @@ namespace ZALDETIA.SchedulerNET.Tests
             return new ContainerWithQuantity { ContainerID = ContainerID, ContainerCode = container.ContainerCode, ParentContainerID = container.ParentContainerID,
                 LocationID = container.LocationID, ContainerTypeID = container.ContainerTypeID, IsActive = true };
         }
-        public override List<ItemContainer> GetAllItemsForContainer(int ContainerID) { return new List<ItemContainer>(); }
+        public List<ItemContainer> Items = new List<ItemContainer>();
+        public override List<ItemContainer> GetAllItemsForContainer(int ContainerID) { return Items; }
         public override void BubbleUpContainerTransaction(int ContainerID, string Title, List<ContainerWithQuantity> Before, List<ContainerWithQuantity> After) { Writes.Add("bubble " + Title); }
     }
 
@@ -91,6 +92,28 @@ namespace ZALDETIA.SchedulerNET.Tests
 
                 Assert.Equal("BOX-042 is a child of BOX-009. Please choose a valid parent container to continue.", message);
                 Assert.Empty(data.Writes);
+            }
+        }
+
+        [Fact]
+        public void EditQuantityOpensOnAPartHeldBelowZero()
+        {
+            RecordingDataAccess config = RecordingDataAccess.Configured("");
+            ContainerData data = new ContainerData();
+            clsUser user = new clsUser { UserName = "stock", UserID = Guid.NewGuid(), SecurityXML = "<ZALDETIASecurity><TPContainerEdit Value=\"1\" /></ZALDETIASecurity>" };
+            data.Initialize("", "", "", Guid.Empty, config.SchedulerConfiguration, user, "");
+            data.Types.Add(new ContainerType { ContainerTypeID = 2, Name = "Box", Prefix = "BOX", Number = 42 });
+            data.Containers.Add(new Container { ContainerID = 12, ContainerCode = "BOX-042", ContainerTypeID = 2, LocationID = 4 });
+            // Adding a part whose location holds less than one puts that quantity (here -3) in the container.
+            data.Items.Add(new ItemContainer { ItemID = 7, Code = "HINGE", ItemType = ItemTypeInventoryTransfer.Part, ContainerID = 12, LocationID = 4, QtyOnHand = -3 });
+
+            using (FormContainer form = new FormContainer(null, data, new clsApplicationObject { User = user }, 12, config.SchedulerConfiguration))
+            {
+                form.Show();
+                Find<ListView>(form, "lstItems").Items[0].Selected = true;
+                MenuItem edit = (MenuItem)typeof(FormContainer).GetField("mnuEditQuantity", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(form);
+
+                Assert.Equal(new[] { "Edit Quantity" }, MessageBoxCloser.Answer(() => edit.PerformClick(), dialog => DialogResult.Cancel));
             }
         }
     }

@@ -24,7 +24,7 @@ namespace ZALDETIA.InventoryManager
             Label label = new Label { Text = Code + " (at most " + myItem.MaxQtyOnHand + "):", AutoSize = true, Location = new Point(12, 15) };
             numQuantity.SetBounds(12, 36, 276, 22);
             numQuantity.Maximum = (decimal)Math.Max(myItem.MaxQtyOnHand, 0);
-            numQuantity.Value = (decimal)Math.Min(Math.Max(Item.QtyOnHand, 0), myItem.MaxQtyOnHand);
+            numQuantity.Value = Math.Min((decimal)Math.Max(Item.QtyOnHand, 0), numQuantity.Maximum);
             Button btnOK = new Button { Text = "OK" };
             btnOK.SetBounds(132, 66, 75, 26);
             btnOK.Click += delegate
