@@ -29,7 +29,7 @@ namespace ZALDETIA.SchedulerNET.Tests
             shipment.SetActualTrailerCapacity();
 
             Assert.Equal(250.5, shipment.ActualTrailerCapacity);
-            Assert.Equal(12, shipment.TotalWindowCount);
+            Assert.Equal(36, shipment.TotalWindowCount); // each unsplit group: its line's per-unit count times its quantity (2 x 3, 6 x 5)
             Assert.False(shipment.OverCapacity);
             shipment.TrailerCapacity = 200;
             Assert.True(shipment.OverCapacity);
