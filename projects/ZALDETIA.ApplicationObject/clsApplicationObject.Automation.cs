@@ -21,13 +21,17 @@ namespace ZALDETIA.ApplicationObject
             CreateLocalDataAccess(Guid.Empty);
         }
 
-        /// <summary>The local database the configuration names (SQLite or Access, by its header) as the local data access and the data access, for the user given.</summary>
+        /// <summary>The local database the configuration names (SQLite or Access, by its header) as the local data access and the data access, for the user given; the user takes this machine's ID.</summary>
         public void CreateLocalDataAccess(Guid UserID)
         {
             string sDatabase = AppConfig.LocalBrabeRenDatabase;
             BrandDatabaseType eDatabaseType = ZALDETIA.LocalDataAccess.DBFactory.GetDataProviderType(sDatabase) == DataProviderType.SQLite ? BrandDatabaseType.SqlLite : BrandDatabaseType.Access;
             LocalDataAccess = new ZALDETIA.LocalDataAccess.clsDataAccess(eDatabaseType, sDatabase, AppPath, UserID, AppConfig, new ZALDETIA.LocalDataAccess.CacheOptions());
             DataAccess = LocalDataAccess;
+            // This machine's ID, which the Autoloader keeps in the client folder's local database (008's GetMID); a local
+            // database the Autoloader did not make holds none, and the user keeps Guid.Empty.
+            try { User.MachineID = new ZALDETIA.AutoloaderLib.AutoloaderLib(AppPath).GetMID(); }
+            catch (Exception ex) { System.Diagnostics.Trace.WriteLine("CreateLocalDataAccess: no machine ID: " + ex.Message); }
         }
 
         /// <summary>Set by the PK test automation before it runs the rules.</summary>

@@ -25,7 +25,7 @@ namespace ZALDETIA.ApplicationObject
 
         /// <summary>
         /// Makes RemoteDataAccessSQL: the server database's data access on the configuration's
-        /// SQLServerConnectionString, working for the logged-in user, if any, and the data access
+        /// SQLServerConnectionString, working for the logged-in user and its machine, if any, and the data access
         /// of an object made without the local store (a web service's). The programs pass
         /// true and the scheduler null; the parts do not say what the flag chose (its logging
         /// wrapper is left out), so each value makes the same data access.
@@ -35,7 +35,10 @@ namespace ZALDETIA.ApplicationObject
             global::ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL access = new global::ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL();
             access.Initialize(null, AppConfig);
             if (User != null)
+            {
                 access.UserID = User.UserID;
+                access.MachineID = User.MachineID;
+            }
             RemoteDataAccessSQL = access;
             if (m_bServerOnly)
                 DataAccess = access;
@@ -43,11 +46,11 @@ namespace ZALDETIA.ApplicationObject
 
         /// <summary>
         /// Makes User the server database's user of that ID: its details and its merged security,
-        /// with its configurator security for that client (none when clientID is null).
+        /// with its configurator security for that client (none when clientID is null), on the data access's machine.
         /// </summary>
         public void FillUserFromSqlServer(Guid userID, Guid? clientID)
         {
-            clsUser user = new clsUser { UserID = userID };
+            clsUser user = new clsUser { UserID = userID, MachineID = RemoteDataAccessSQL.MachineID };
             ((global::ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL)RemoteDataAccessSQL).FillUserAndSecurity(user, clientID);
             User = user;
             RemoteDataAccessSQL.UserID = userID;

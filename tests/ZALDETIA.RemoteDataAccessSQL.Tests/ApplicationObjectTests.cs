@@ -1,5 +1,6 @@
 using System;
 using System.Data.SqlClient;
+using System.Data.SQLite;
 using System.IO;
 using Xunit;
 using ZALDETIA.ApplicationConfiguration;
@@ -34,6 +35,40 @@ namespace ZALDETIA.RemoteDataAccessSQL.Tests
             finally
             {
                 Directory.Delete(folder, true);
+            }
+        }
+
+        /// <summary>
+        /// The tools' start (045, 036): the application object over the client folder's local database
+        /// takes the machine ID the Autoloader keeps there, and its server data access writes it on history rows and locks.
+        /// </summary>
+        [Fact]
+        public void TheStartTakesThisMachinesIDFromTheLocalDatabase()
+        {
+            string folder = Path.GetDirectoryName(typeof(clsApplicationConfiguration).Assembly.Location);
+            string database = Path.Combine(folder, "Braberen.sdf");
+            try
+            {
+                using (SQLiteConnection connection = new SQLiteConnection("Data Source=" + database))
+                {
+                    connection.Open();
+                    new SQLiteCommand("CREATE TABLE MachineID (MachineID uniqueidentifier NOT NULL PRIMARY KEY, HasMachineCheckFile int)", connection).ExecuteNonQuery();
+                }
+                Guid machineID = new ZALDETIA.AutoloaderLib.AutoloaderLib(folder).GetMID();
+
+                clsApplicationObject app = new clsApplicationObject(folder);
+                app.CreateRemoteDataAccessSQL(true);
+
+                Assert.NotEqual(Guid.Empty, machineID);
+                Assert.Equal(machineID, app.User.MachineID);
+                Assert.Equal(machineID, app.RemoteDataAccessSQL.MachineID);
+            }
+            finally
+            {
+                SQLiteConnection.ClearAllPools();
+                File.Delete(database);
+                foreach (string checkFile in Directory.GetFiles(folder, "*.donotcopy"))
+                    File.Delete(checkFile);
             }
         }
     }
