@@ -97,6 +97,8 @@ namespace ZALDETIA.SchedulerNET
             // The user's own settings are kept as its differences from its group's (029), so its rights are its group's with its own merged over them (as 155 signs in).
             if (groups.Count > 0)
                 appObject.User.SecurityXML = new TormeVex.XMLMerger(groups[0].SecurityXML, appObject.User.SecurityXML).MergeXML();
+            // The machine ID the Autoloader has just read or made in the folder's local database, which the user's history and transactions carry.
+            appObject.FillUserMachineID();
 
             BaseDataAccess dataAccess = CreateDataAccess(config);
             dataAccess.Initialize(config.BraberenConnectionString, config.SchedulerConnectionString, config.ParadigmPlusConnectionString,

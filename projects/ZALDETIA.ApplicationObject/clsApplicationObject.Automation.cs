@@ -28,10 +28,17 @@ namespace ZALDETIA.ApplicationObject
             BrandDatabaseType eDatabaseType = ZALDETIA.LocalDataAccess.DBFactory.GetDataProviderType(sDatabase) == DataProviderType.SQLite ? BrandDatabaseType.SqlLite : BrandDatabaseType.Access;
             LocalDataAccess = new ZALDETIA.LocalDataAccess.clsDataAccess(eDatabaseType, sDatabase, AppPath, UserID, AppConfig, new ZALDETIA.LocalDataAccess.CacheOptions());
             DataAccess = LocalDataAccess;
-            // This machine's ID, which the Autoloader keeps in the client folder's local database (008's GetMID); a local
-            // database the Autoloader did not make holds none, and the user keeps Guid.Empty.
+            FillUserMachineID();
+        }
+
+        /// <summary>
+        /// Gives the user this machine's ID, which the Autoloader keeps in the client folder's local database (008's GetMID);
+        /// a local database the Autoloader did not make holds none, and the user keeps Guid.Empty.
+        /// </summary>
+        public void FillUserMachineID()
+        {
             try { User.MachineID = new ZALDETIA.AutoloaderLib.AutoloaderLib(AppPath).GetMID(); }
-            catch (Exception ex) { System.Diagnostics.Trace.WriteLine("CreateLocalDataAccess: no machine ID: " + ex.Message); }
+            catch (Exception ex) { System.Diagnostics.Trace.WriteLine("FillUserMachineID: no machine ID: " + ex.Message); }
         }
 
         /// <summary>Set by the PK test automation before it runs the rules.</summary>
