@@ -44,6 +44,28 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void AViewSortsByItsFieldsDefaultSortWhenAQuoteHeaderColumnIsInIt()
+        {
+            // The setup screen leaves Mark Carton first and PO descending second; the schedules
+            // screen then calls SortMe, and the shipping screen lists DefaultSortFields.
+            BaseView view = new BaseView();
+            view.Fields.Add(new ViewField { Name = "PO", DefaultSortIndex = 1, DefaultSortOrder = System.Windows.Forms.SortOrder.Descending, ColumnType = typeof(int) });
+            view.Fields.Add(new ViewField { Name = "Mark Carton", DBColumnName = "QuoteHeader", DefaultSortIndex = 0, DefaultSortOrder = System.Windows.Forms.SortOrder.Ascending });
+            foreach (string[] row in new[] { new[] { "9", "B" }, new[] { "10", "A" }, new[] { "9", "A" } })
+            {
+                ViewItem item = new ViewItem();
+                item.Fields.Add(new ViewValue(row[0]));
+                item.Fields.Add(new ViewValue(row[1]));
+                view.ViewItems.Add(item);
+            }
+
+            view.SortMe();
+
+            Assert.Equal(2, view.DefaultSortFields.Count);
+            Assert.Equal(new[] { "10A", "9A", "9B" }, System.Linq.Enumerable.Select(view.ViewItems, i => i.Fields[0].Value + i.Fields[1].Value));
+        }
+
+        [Fact]
         public void AnAssemblyTagsInstructionsComeBackFromItsSerialization()
         {
             AssemblyToScheduleViewTag tag = new AssemblyToScheduleViewTag();

@@ -63,9 +63,15 @@ namespace ZALDETIA.View
         /// <summary>The sort columns the user chose (ISortByViewColumn), overriding the default ones.</summary>
         public ArrayList ViewSortFields { get; set; }
 
+        /// <summary>The fields' own default sort (index and direction, as the setup screen sets them) where any field has one, else the view's.</summary>
         public List<ISortByViewColumn> DefaultSortFields
         {
-            get { return m_oDefaultSortFields; }
+            get
+            {
+                List<ISortByViewColumn> byFields = Fields.Select((f, i) => new { f, i }).Where(x => x.f.DefaultSortIndex >= 0).OrderBy(x => x.f.DefaultSortIndex)
+                    .Select(x => (ISortByViewColumn)new SortByViewColumn(x.i, x.f.ColumnType, x.f.DefaultSortOrder == SortOrder.Descending ? SortOrder.Descending : SortOrder.Ascending)).ToList();
+                return byFields.Count > 0 ? byFields : m_oDefaultSortFields;
+            }
         }
         #endregion
 
@@ -496,7 +502,7 @@ namespace ZALDETIA.View
         {
             List<IComparer> columns = new List<IComparer>(m_oSortColumns);
             if (columns.Count == 0)
-                columns.AddRange(m_oDefaultSortFields.Select(f => f.Comparer));
+                columns.AddRange(DefaultSortFields.Select(f => f.Comparer));
             if (columns.Count == 0)
                 return;
             List<KeyValuePair<int, ViewItem>> indexed = ViewItems.Select((item, index) => new KeyValuePair<int, ViewItem>(index, item)).ToList();
