@@ -7,7 +7,8 @@ namespace TormeVex
 {
     /// <summary>
     /// Sorts list view items by one column's text, read as the column's type (a number or a date
-    /// compares by value; a text that does not parse sorts before those that do), in the order given.
+    /// compares by value; a text that does not parse sorts before those that do; a sales order or line number by its
+    /// master and line numbers), in the order given.
     /// </summary>
     public class ListViewItemComparer : IComparer
     {
@@ -54,7 +55,22 @@ namespace TormeVex
                 bool pb = double.TryParse(b, NumberStyles.Any, CultureInfo.CurrentCulture, out nb);
                 return pa && pb ? na.CompareTo(nb) : pa.CompareTo(pb);
             }
+            if (m_oType == typeof(Quotation.LineItemMasterComparer))
+            {
+                // A sales order or line number: the master, then the line after the dash, each as a number ("1000-9" before "1000-10").
+                string[] sa = a.Trim().Split(new[] { '-' }, 2), sb = b.Trim().Split(new[] { '-' }, 2);
+                int master = CompareInts(sa[0], sb[0]);
+                return master != 0 ? master : CompareInts(sa.Length > 1 ? sa[1] : null, sb.Length > 1 ? sb[1] : null);
+            }
             return string.Compare(a, b, StringComparison.CurrentCulture);
+        }
+
+        /// <summary>As numbers where both parse; a number before a text; else as text.</summary>
+        private static int CompareInts(string a, string b)
+        {
+            int ia, ib;
+            bool pa = int.TryParse(a, out ia), pb = int.TryParse(b, out ib);
+            return pa && pb ? ia.CompareTo(ib) : pa != pb ? pb.CompareTo(pa) : string.Compare(a, b, StringComparison.OrdinalIgnoreCase);
         }
     }
 }

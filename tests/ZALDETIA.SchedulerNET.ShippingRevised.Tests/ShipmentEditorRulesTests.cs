@@ -106,6 +106,29 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
         }
 
         /// <summary>
+        /// The sales order and line number columns (type LineItemMasterComparer) sort the master and the line after the dash
+        /// as numbers, as the view's CompareLineItemMaster does: "1000-9" before "1000-10", line 9 before line 10.
+        /// </summary>
+        [Fact]
+        public void TheSalesOrderAndLineColumnsSortTheirNumbersAsNumbers()
+        {
+            Shipment shipment = new Shipment();
+            shipment.WorkOrderGroups.Add(new WorkOrderGroup { ID = Guid.NewGuid(), WorkOrderGroupNumber = "5001", SalesOrderNumber = "1000-10", LineNumber = "10" });
+            shipment.WorkOrderGroups.Add(new WorkOrderGroup { ID = Guid.NewGuid(), WorkOrderGroupNumber = "5002", SalesOrderNumber = "1000-9", LineNumber = "9" });
+            clsApplicationObject application = new clsApplicationObject { User = new clsUser { UserName = "planner" } };
+            using (FormAddEditShipment form = new FormAddEditShipment(application, new EditorData(), Configuration(), shipment, true))
+            {
+                form.Show();
+                ListView groups = (ListView)form.Controls.Find("lvWorkOrderGroups", true)[0];
+                foreach (int column in new[] { 1, 2 })
+                {
+                    typeof(ListView).GetMethod("OnColumnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(groups, new object[] { new ColumnClickEventArgs(column) });
+                    Assert.Equal(new[] { "5002", "5001" }, groups.Items.Cast<ListViewItem>().Select(i => i.Text));
+                }
+            }
+        }
+
+        /// <summary>
         /// A new packaging type on a group takes the old packaging's weight out of each work order's total and puts the new one's
         /// in (per unit, times the quantity), and the details tab flags the load once it passes the trailer's capacity.
         /// </summary>

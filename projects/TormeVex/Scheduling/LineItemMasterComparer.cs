@@ -1,7 +1,7 @@
 namespace TormeVex.Quotation
 {
     /// <summary>The column type 013's shipment editor gives its sales order and line number columns, for its list's
-    /// sorter; it holds no members of its own (the sorter compares the columns as text).</summary>
+    /// sorter; it holds no members of its own (the sorter compares the master and line numbers as numbers).</summary>
     public class LineItemMasterComparer
     {
     }
