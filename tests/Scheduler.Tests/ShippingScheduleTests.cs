@@ -101,6 +101,31 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void TheShippingSchedulesHeaderClickSortsTheFoundOrdersByThatColumnAndASecondClickReverses()
+        {
+            // Column 8 of the default view is the line number (LI #, a number).
+            System.Data.DataTable rows = ScreenData.Table("WorkOrderNumber", "LILineNumber");
+            rows.Rows.Add("5001", "10");
+            rows.Rows.Add("5002", "9");
+            m_oData.Procedures["GetOrdersWithStatusFiltered"] = rows;
+            Form schedule = (Form)m_oWindow.OpenScreen("Shipping/Shipping Schedule");
+            schedule.Hide();
+            Find<CheckBox>(schedule, "ckxSONumber").Checked = true;
+            Find<TextBox>(schedule, "txtSONumber1").Text = "5000";
+            MessageBoxCloser.Answer(() => typeof(Button).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(Find<Button>(schedule, "buttonSearch"), new object[] { System.EventArgs.Empty }), dialog => DialogResult.OK);
+
+            ShippingScheduleControl control = Find<ShippingScheduleControl>(schedule, "shippingScheduleControl1");
+            ListView list = (ListView)control.Controls.Find("listView1", true)[0];
+            foreach (string[] expected in new[] { new[] { "5002", "5001" }, new[] { "5001", "5002" } })
+            {
+                typeof(ListView).GetMethod("OnColumnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(list, new object[] { new ColumnClickEventArgs(8) });
+                ListViewItem[] listed = (ListViewItem[])typeof(ShippingScheduleControl).GetField("m_oListViewItemList", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(control);
+                Assert.Equal(expected, listed.Select(i => ((ZALDETIA.View.WorkOrderViewTag)i.Tag).WorkOrderNumber));
+            }
+            schedule.Dispose();
+        }
+
+        [Fact]
         public void TheShippingSchedulesRowsKeepTheListsTextColour()
         {
             // 287 passes -1, the "no start date column" of the schedules' GetFontColor, as the rows' font colour.

@@ -78,20 +78,21 @@ namespace ZALDETIA.View
         #region List view rows and CSV
         public ListViewItem[] GenerateToListViewItemCollection()
         {
-            return GenerateToListViewItemCollection(false, 0, false);
+            return GenerateToListViewItemCollection(false, 0, true);
         }
 
         public ListViewItem[] GenerateToListViewItemCollection(bool ApplyFilter)
         {
-            return GenerateToListViewItemCollection(ApplyFilter, 0, false);
+            return GenerateToListViewItemCollection(ApplyFilter, 0, true);
         }
 
         public ListViewItem[] GenerateToListViewItemCollection(bool ApplyFilter, int FontColor)
         {
-            return GenerateToListViewItemCollection(ApplyFilter, FontColor, false);
+            return GenerateToListViewItemCollection(ApplyFilter, FontColor, true);
         }
 
-        /// <summary>One row per item (only the items the filters let through when ApplyFilter),
+        /// <summary>One row per item (only the items the filters let through when ApplyFilter), sorted by the view's sort
+        /// columns unless bSortItems is false (the shorter forms sort: the lists' header clicks add a column and reload),
         /// its first value as text and the others as sub-items, its tag as the row's Tag.
         /// FontColor is the index of the view's "start date" field (-1 for none), as the schedules'
         /// GetFontColor finds it; no part gives the colours it stands for, so rows keep the list's own.</summary>
