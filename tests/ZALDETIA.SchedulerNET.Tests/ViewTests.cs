@@ -66,6 +66,24 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void AViewsWorkOrderNumberColumnSortsItsNumbersAsNumbers()
+        {
+            WorkOrderView view = WorkOrderView.GenerateDefaultView();
+            int column = view.Fields.FindIndex(f => f.ColumnType == typeof(TormeVex.Scheduling.WorkOrder));
+            foreach (string number in new[] { "10000", "9999" })
+            {
+                ViewItem item = new ViewItem();
+                foreach (ViewField field in view.Fields)
+                    item.Fields.Add(new ViewValue(field == view.Fields[column] ? number : ""));
+                view.ViewItems.Add(item);
+            }
+
+            view.AddSortColumn(view.GetFieldIComparer(column, true));
+
+            Assert.Equal(new[] { "9999", "10000" }, System.Linq.Enumerable.Select(view.GenerateToListViewItemCollection(), row => row.SubItems[column].Text));
+        }
+
+        [Fact]
         public void AnAssemblyTagsInstructionsComeBackFromItsSerialization()
         {
             AssemblyToScheduleViewTag tag = new AssemblyToScheduleViewTag();

@@ -9,7 +9,7 @@ namespace ZALDETIA.View
 {
     /// <summary>
     /// A sort column of a view: the index of the column and its type, which decide how two rows'
-    /// values compare (numbers and dates by value, quote numbers naturally, text ignoring case;
+    /// values compare (numbers and dates by value, quote and work order numbers naturally, text ignoring case;
     /// an empty value first), and the direction.
     /// </summary>
     public class SortByViewColumn : ISortByViewColumn
@@ -62,7 +62,7 @@ namespace ZALDETIA.View
                 if (double.TryParse(a, NumberStyles.Any, CultureInfo.CurrentCulture, out na) && double.TryParse(b, NumberStyles.Any, CultureInfo.CurrentCulture, out nb))
                     return na.CompareTo(nb);
             }
-            else if (columnType == typeof(SortByQuoteNumber))
+            else if (columnType == typeof(SortByQuoteNumber) || columnType == typeof(TormeVex.Scheduling.WorkOrder))
             {
                 return new SortByQuoteNumber(a).CompareTo(new SortByQuoteNumber(b));
             }
