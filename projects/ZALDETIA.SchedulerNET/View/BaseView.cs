@@ -63,29 +63,36 @@ namespace ZALDETIA.View
         /// <summary>The sort columns the user chose (ISortByViewColumn), overriding the default ones.</summary>
         public ArrayList ViewSortFields { get; set; }
 
+        /// <summary>The fields' own default sort (index and direction, as the setup screen sets them) where any field has one, else the view's.</summary>
         public List<ISortByViewColumn> DefaultSortFields
         {
-            get { return m_oDefaultSortFields; }
+            get
+            {
+                List<ISortByViewColumn> byFields = Fields.Select((f, i) => new { f, i }).Where(x => x.f.DefaultSortIndex >= 0).OrderBy(x => x.f.DefaultSortIndex)
+                    .Select(x => (ISortByViewColumn)new SortByViewColumn(x.i, x.f.ColumnType, x.f.DefaultSortOrder == SortOrder.Descending ? SortOrder.Descending : SortOrder.Ascending)).ToList();
+                return byFields.Count > 0 ? byFields : m_oDefaultSortFields;
+            }
         }
         #endregion
 
         #region List view rows and CSV
         public ListViewItem[] GenerateToListViewItemCollection()
         {
-            return GenerateToListViewItemCollection(false, 0, false);
+            return GenerateToListViewItemCollection(false, 0, true);
         }
 
         public ListViewItem[] GenerateToListViewItemCollection(bool ApplyFilter)
         {
-            return GenerateToListViewItemCollection(ApplyFilter, 0, false);
+            return GenerateToListViewItemCollection(ApplyFilter, 0, true);
         }
 
         public ListViewItem[] GenerateToListViewItemCollection(bool ApplyFilter, int FontColor)
         {
-            return GenerateToListViewItemCollection(ApplyFilter, FontColor, false);
+            return GenerateToListViewItemCollection(ApplyFilter, FontColor, true);
         }
 
-        /// <summary>One row per item (only the items the filters let through when ApplyFilter),
+        /// <summary>One row per item (only the items the filters let through when ApplyFilter), sorted by the view's sort
+        /// columns unless bSortItems is false (the shorter forms sort: the lists' header clicks add a column and reload),
         /// its first value as text and the others as sub-items, its tag as the row's Tag.
         /// FontColor is the index of the view's "start date" field (-1 for none), as the schedules'
         /// GetFontColor finds it; no part gives the colours it stands for, so rows keep the list's own.</summary>
@@ -500,7 +507,7 @@ namespace ZALDETIA.View
         {
             List<IComparer> columns = new List<IComparer>(m_oSortColumns);
             if (columns.Count == 0)
-                columns.AddRange(m_oDefaultSortFields.Select(f => f.Comparer));
+                columns.AddRange(DefaultSortFields.Select(f => f.Comparer));
             if (columns.Count == 0)
                 return;
             List<KeyValuePair<int, ViewItem>> indexed = ViewItems.Select((item, index) => new KeyValuePair<int, ViewItem>(index, item)).ToList();
