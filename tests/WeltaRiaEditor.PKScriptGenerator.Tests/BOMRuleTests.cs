@@ -48,6 +48,39 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.True(bom.CSAssemblyPartFiltering(Unit("Bronze"), 3, 12));
         }
 
+        [Fact]
+        public void AStandardPK1015BillOfMaterialsCompilesItsCustomAndVirtualFunctionValueRulesAndRunsThemWithTheUnitAndAssembly()
+        {
+            var data = new ScriptGeneratorTests.RulesInMemory { StandardPKVersion = "3.5.1020.0" };
+            var custom = PartRuleWhereWhite(7, SimpleRuleTypes.WindowPartValue, SRActions.ReplaceValue);
+            ((BOMRuleAction)custom.ActionInformation).CustomValueFunction = new CustomFunction(5, "SillLength", CustomFunctionTypes.BOMValue);
+            var vf = PartRuleWhereWhite(8, SimpleRuleTypes.WindowPartValue, SRActions.SuffixValue);
+            ((BOMRuleAction)vf.ActionInformation).VirtualFunction = new BOMVirtualFunction(6, "Times", "VF_Times");
+            ((BOMRuleAction)vf.ActionInformation).VirtualFunctionArgs = new[] { "x", "2" };
+            var values = new RuleDefinitionList { custom, vf };
+            values.BOMTargetID = 12;
+            data.BomRules[SimpleRuleTypes.WindowPartValue] = new List<RuleDefinitionList> { values };
+            // The PK's own class over the generated one, as 268's BillOfMaterials, with its custom BOM value (by the unit and assembly), and a virtual function.
+            data.Scripts[140] = "Imports WeltaRia\nImports TormeVex\nImports WeltaRia.PKLibrary\nPublic Class GeneratedScript_BillOfMaterials\n    Inherits NonCS_BillOfMaterials\nEnd Class\n";
+            const string pk = "Public Class BillOfMaterials\n    Inherits GeneratedScript_BillOfMaterials\n"
+                + "    Protected Overrides Function CustomBOMValue(FunctionName As String, Params As CustomBOMValueParam) As String\n"
+                + "        Return FunctionName & \" \" & Params.Attributes.ReferenceWindow.QuestionGroups(\"Options\").Questions(\"Color\").CurrentAnswer.BackendName & \" \" & Params.Attributes.ParentAssemblyID\n    End Function\nEnd Class\n"
+                + "Public Module VirtualFunctions\n    Public Function VF_Times(oAttributes As NonCS_BillOfMaterials.BOMLookupRoutineAttributes, Sep As String, Factor As String) As String\n"
+                + "        Return Sep & (oAttributes.ParentAssemblyID * CInt(Factor))\n    End Function\nEnd Module\n";
+            var messages = new List<string>();
+            var generator = new ScriptGenerator(new GenerateScriptOptions { GenerateAllBOM = true }, (WeltaRiaEditor.Data.IEditorDataAccess)data.GetTransparentProxy());
+            generator.StatusMessage += (caller, args) => messages.Add(args.Message);
+
+            Assert.True(generator.GenerateScript(null), string.Join(Environment.NewLine, messages));
+            string script = data.Scripts[140];
+            Assert.Contains("sVal = VF_Times(oAttributes, \"x\", \"2\")", script);
+            var bom = (WeltaRia.PKLibrary.NonCS_BillOfMaterials)Activator.CreateInstance(Assembly.LoadFile(ScriptGeneratorTests.CompiledLibrary(script + pk, "PKSample", "PKSampleBOMFunctions")).GetType("PKSample.BillOfMaterials"));
+            bom.DebugMode = true;
+
+            Assert.Equal("SillLength White 3x6", bom.GetPartValue(Unit("White"), 3, 12));
+            Assert.Equal("", bom.GetPartValue(Unit("Bronze"), 3, 12));
+        }
+
         /// <summary>A data access whose attribute table of group 4 holds "10".</summary>
         private class SillTable : System.Runtime.Remoting.Proxies.RealProxy
         {

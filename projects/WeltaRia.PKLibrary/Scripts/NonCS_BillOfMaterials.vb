@@ -4,21 +4,43 @@
 Public MustInherit Class NonCS_BillOfMaterials
     Inherits VSAPKLibrary
 
-    ''' <summary>Where in the BOM a custom value or condition is asked for: the unit and the parent assembly and part.</summary>
-    Public Class BOMValueAttributes
+    ''' <summary>
+    ''' Where in the BOM a generated value rule asks a custom value, condition or virtual function: the unit and the
+    ''' assembly and part (the part only for a part instruction's value), as the generator constructs it. A wrapping's
+    ''' or mull's unit is its common's first, as the description's reference window is.
+    ''' </summary>
+    Public Class BOMLookupRoutineAttributes
         Public Property ReferenceWindow As AWindow
         Public Property ParentAssemblyID As Integer
         Public Property ParentAssemblyPartID As Integer
+
+        Public Sub New(ByVal SourceWindow As AWindow, ByVal AssemblyID As Integer, Optional ByVal PartID As Integer = 0)
+            ReferenceWindow = SourceWindow
+            ParentAssemblyID = AssemblyID
+            ParentAssemblyPartID = PartID
+        End Sub
+        Public Sub New(ByVal SourceCommon As AVSACommon, ByVal AssemblyID As Integer, Optional ByVal PartID As Integer = 0)
+            Me.New(If(SourceCommon.Windows.Count > 0, CType(SourceCommon.Windows(0), AWindow), Nothing), AssemblyID, PartID)
+        End Sub
+        Public Sub New(ByVal SourceMull As Mull, ByVal SourceCommon As AVSACommon, ByVal AssemblyID As Integer, Optional ByVal PartID As Integer = 0)
+            Me.New(SourceCommon, AssemblyID, PartID)
+        End Sub
     End Class
 
     ''' <summary>What a custom BOM value is computed for.</summary>
     Public Class CustomBOMValueParam
-        Public Property Attributes As New BOMValueAttributes
+        Public Property Attributes As BOMLookupRoutineAttributes
+        Public Sub New(ByVal oAttributes As BOMLookupRoutineAttributes)
+            Attributes = oAttributes
+        End Sub
     End Class
 
     ''' <summary>What a custom BOM value condition is evaluated for.</summary>
     Public Class CustomBOMValueConditionParam
-        Public Property Attributes As New BOMValueAttributes
+        Public Property Attributes As BOMLookupRoutineAttributes
+        Public Sub New(ByVal oAttributes As BOMLookupRoutineAttributes)
+            Attributes = oAttributes
+        End Sub
     End Class
 
     ''' <summary>The window whose BOM an exclusion condition is evaluated for.</summary>
@@ -118,6 +140,13 @@ Public MustInherit Class NonCS_BillOfMaterials
     End Sub
     Protected Sub AddHistoryLogEntryLookupTableRule(ByVal ruleID As Integer, ByVal returnValue As String, ByVal assemblyID As String, ByVal instructionID As String, ByVal partID As String, ByVal routingCodeID As String, ByVal action As BomHistoryActions, ByVal target As BomHistoryTargets, ByVal lookupName As String)
         AddHistoryLogEntry(ruleID, returnValue, assemblyID, instructionID, partID, routingCodeID, action, target, lookupName)
+    End Sub
+    Protected Sub AddHistoryLogEntryCustomFunctionRule(ByVal ruleID As Integer, ByVal returnValue As String, ByVal assemblyID As String, ByVal instructionID As String, ByVal partID As String, ByVal routingCodeID As String, ByVal action As BomHistoryActions, ByVal target As BomHistoryTargets, ByVal functionName As String)
+        AddHistoryLogEntry(ruleID, returnValue, assemblyID, instructionID, partID, routingCodeID, action, target, functionName)
+    End Sub
+    ''' <summary>The virtual function's name, then the arguments the rule hands it.</summary>
+    Protected Sub AddHistoryLogEntryVirtualFunctionRule(ByVal ruleID As Integer, ByVal returnValue As String, ByVal assemblyID As String, ByVal instructionID As String, ByVal partID As String, ByVal routingCodeID As String, ByVal action As BomHistoryActions, ByVal target As BomHistoryTargets, ByVal ParamArray functionNameAndArguments() As String)
+        AddHistoryLogEntry(ruleID, returnValue, assemblyID, instructionID, partID, routingCodeID, action, target, String.Join(" ", functionNameAndArguments))
     End Sub
     Protected Sub AddHistoryLogEntryFilterRule(ByVal ruleID As Integer, ByVal returnValue As String, ByVal assemblyID As String, ByVal instructionID As String, ByVal partID As String, ByVal routingCodeID As String, ByVal action As BomHistoryActions, ByVal target As BomHistoryTargets)
         AddHistoryLogEntry(ruleID, returnValue, assemblyID, instructionID, partID, routingCodeID, action, target, String.Empty)
