@@ -172,14 +172,14 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         [Fact]
-        public void AUnitsWindowSetLookupLooksUpTheWindowSetsSize()
+        public void AUnitsWindowSetLookupLooksUpTheWindowSetsSizeInTheQuotesPriceBook()
         {
             var table = new RuleLookup { Name = "Sizes", LookupType = RuleLookupTypes.Dimensional, CalcDimension = CustomCalculationDimensions.WindowSet, LookupMethod = RuleDimLookupRoundingOrders.InterpolateThenWidth };
             var pricing = Loaded(Generated(new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = AreaLabor, Action = SRActions.Set, ValuePricingLookup = table }), "PK135UnitsWindowSetLookup");
             pricing.DataAccess = (WeltaRia.Data.IDataAccess)new SizeTable().GetTransparentProxy();
 
             Assert.Equal("3456", Priced(pricing, "White", true, 36f, 48f, (common, unit) => common.WindowSets[0].Width = 72));
-            Assert.EndsWith(": 72 x 48", SizeTable.Last);
+            Assert.Equal("Sizes 1: 72 x 48", SizeTable.Last);
         }
 
         /// <summary>A data access whose dimension price table prices a size at its width by its height, and keeps the table, book and size it was asked for.</summary>

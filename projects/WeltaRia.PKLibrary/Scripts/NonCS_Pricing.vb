@@ -295,13 +295,13 @@ Public MustInherit Class NonCS_Pricing
     End Function
 
     ''' <summary>
-    ''' The price of a dimension price table row for the dimension set's size (SizeOf), in the price book (the data access matches the row), rounding first the dimension
+    ''' The price of a dimension price table row for the dimension set's size (SizeOf), in the price group and the quote's price book (the data access matches the row), rounding first the dimension
     ''' RoundFirstBy names when the data access's lookup knows it (else width first, its default).
     ''' </summary>
-    Protected Function DimensionalLookup(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, ByVal UseCallSize As Boolean, ByVal RoundFirstBy As RoundFirst, ByVal PriceTable As String, ByVal PriceBookID As Integer) As Single
+    Protected Function DimensionalLookup(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, ByVal UseCallSize As Boolean, ByVal RoundFirstBy As RoundFirst, ByVal PriceTable As String, ByVal PriceGroup As Integer) As Single
         Dim fWidth, fHeight As Single
         SizeOf(SourceUnit, SourceGlass, Nothing, DimensionSet, 0, RoundingDirections.None, fWidth, fHeight)
-        Return LookupBySize(DataAccess, PriceTable, "0", fWidth, fHeight, RoundFirstBy, PriceBookID)
+        Return LookupBySize(DataAccess, PriceTable, PriceGroup.ToString(), fWidth, fHeight, RoundFirstBy, m_iPriceBookID)
     End Function
 
     ''' <summary>A window set's dimensional lookup, as the generator writes it for a window set's price modifier: the window set, the lookup's arguments, the price book and the data access.</summary>
