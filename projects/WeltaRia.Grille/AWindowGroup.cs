@@ -20,6 +20,10 @@ namespace WeltaRia
 
         public DimensionList Dimensions { get; set; } = new DimensionList();
 
+        /// <summary>The group's width and height: its width and height dimensions' values, 0 without one.</summary>
+        public float GetWidth() => Dimensions.FindByType(MeasurementTypes.Width)?.Value ?? 0;
+        public float GetHeight() => Dimensions.FindByType(MeasurementTypes.Height)?.Value ?? 0;
+
         /// <summary>The windows of every windowset, in order.</summary>
         public WindowList GetAllWindows()
         {

@@ -149,6 +149,9 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             };
 
             Assert.Equal("4320", Priced(Loaded(Generated(AreaOf(CustomCalculationDimensions.WindowGroup)), "PK135AreaWindowGroup"), "White", true, 35.5f, 47.25f, inAGroup));
+            var groupWidth = new PricingRuleAction { RuleActionID = 1, PriceBookID = 1, TargetPriceModID = 1, TargetPriceMod = AreaLabor, Action = SRActions.Set, ValueStandardPricingVariable = StandardCalculations.WindowGroupWidth };
+            // The rule holds where the group's width is 72 (the simple rules' window group width) and prices that width.
+            Assert.Equal("72", Priced(Loaded(Generated(groupWidth, "3.5.1020.0", 72f), "PK135WindowGroupWidth"), "White", true, 35.5f, 47.25f, inAGroup));
         }
 
         [Fact]
@@ -208,9 +211,12 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         /// <summary>The pricing entry (PK library 135) the generator writes for the rule 'white direct set' with that action.</summary>
         private static string Generated(PricingRuleAction action, params PriceMod[] otherMods) => Generated(action, "3.5.1020.0", otherMods);
 
-        private static string Generated(PricingRuleAction action, string standardPKVersion, params PriceMod[] otherMods)
+        private static string Generated(PricingRuleAction action, string standardPKVersion, params PriceMod[] otherMods) => Generated(action, standardPKVersion, null, otherMods);
+
+        private static string Generated(PricingRuleAction action, string standardPKVersion, float? windowGroupWidth, params PriceMod[] otherMods)
         {
             var rule = (RuleDefinition)typeof(ScriptGeneratorTests).GetMethod("HideColonialWhereWhite", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+            rule.ConditionInformation.WindowGroupWidth = windowGroupWidth;
             rule.RuleType = SimpleRuleTypes.Pricing;
             rule.ActionInformation = action;
             var data = new ScriptGeneratorTests.RulesInMemory { StandardPKVersion = standardPKVersion };

@@ -407,7 +407,7 @@ Public MustInherit Class NonCS_Pricing
                 Width = If(oOverall?.Questions(sOverall & "Width")?.CurrentFloatValue, 0) : Height = If(oOverall?.Questions(sOverall & "Height")?.CurrentFloatValue, 0)
             Case DimensionSets.WindowGroup
                 Dim oGroup As AWindowGroup = If(SourceWindowset IsNot Nothing, SourceWindowset.ParentWindowGroup, m_Common.GetWindowGroup())
-                Width = If(oGroup?.Dimensions.FindByType(MeasurementTypes.Width)?.Value, 0) : Height = If(oGroup?.Dimensions.FindByType(MeasurementTypes.Height)?.Value, 0)
+                Width = If(oGroup?.GetWidth(), 0) : Height = If(oGroup?.GetHeight(), 0)
             Case DimensionSets.WindowSet
                 Width = SourceWindowset.Width : Height = SourceWindowset.Height
             Case Else
@@ -421,6 +421,14 @@ Public MustInherit Class NonCS_Pricing
         End Select
         Width = RoundedBy(Width, PrePrecision, PreDirection) : Height = RoundedBy(Height, PrePrecision, PreDirection)
     End Sub
+
+    ''' <summary>The width and height of the common's window group (0 outside a group), as the generator writes the window group's standard pricing variables.</summary>
+    Protected Function GetWindowGroupWidth() As Single
+        Return If(m_Common.GetWindowGroup()?.GetWidth(), 0)
+    End Function
+    Protected Function GetWindowGroupHeight() As Single
+        Return If(m_Common.GetWindowGroup()?.GetHeight(), 0)
+    End Function
 
     ''' <summary>The value rounded to the precision in the direction (Round); a precision of 0 or the direction None leaves it.</summary>
     Private Shared Function RoundedBy(ByVal Value As Single, ByVal Precision As Single, ByVal Direction As RoundingDirections) As Single
