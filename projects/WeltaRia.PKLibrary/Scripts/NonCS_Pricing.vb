@@ -295,13 +295,13 @@ Public MustInherit Class NonCS_Pricing
     End Function
 
     ''' <summary>
-    ''' The price of a dimension price table row for the dimension set's size (SizeOf), in the price book (the data access matches the row), rounding first the dimension
+    ''' The price of a dimension price table row for the dimension set's size (SizeOf), in the price group and the quote's price book (the data access matches the row), rounding first the dimension
     ''' RoundFirstBy names when the data access's lookup knows it (else width first, its default).
     ''' </summary>
-    Protected Function DimensionalLookup(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, ByVal UseCallSize As Boolean, ByVal RoundFirstBy As RoundFirst, ByVal PriceTable As String, ByVal PriceBookID As Integer) As Single
+    Protected Function DimensionalLookup(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal DimensionSet As DimensionSets, ByVal UseCallSize As Boolean, ByVal RoundFirstBy As RoundFirst, ByVal PriceTable As String, ByVal PriceGroup As Integer) As Single
         Dim fWidth, fHeight As Single
         SizeOf(SourceUnit, SourceGlass, Nothing, DimensionSet, 0, RoundingDirections.None, fWidth, fHeight)
-        Return LookupBySize(DataAccess, PriceTable, "0", fWidth, fHeight, RoundFirstBy, PriceBookID)
+        Return LookupBySize(DataAccess, PriceTable, PriceGroup.ToString(), fWidth, fHeight, RoundFirstBy, m_iPriceBookID)
     End Function
 
     ''' <summary>A window set's dimensional lookup, as the generator writes it for a window set's price modifier: the window set, the lookup's arguments, the price book and the data access.</summary>
@@ -407,7 +407,7 @@ Public MustInherit Class NonCS_Pricing
                 Width = If(oOverall?.Questions(sOverall & "Width")?.CurrentFloatValue, 0) : Height = If(oOverall?.Questions(sOverall & "Height")?.CurrentFloatValue, 0)
             Case DimensionSets.WindowGroup
                 Dim oGroup As AWindowGroup = If(SourceWindowset IsNot Nothing, SourceWindowset.ParentWindowGroup, m_Common.GetWindowGroup())
-                Width = If(oGroup?.Dimensions.FindByType(MeasurementTypes.Width)?.Value, 0) : Height = If(oGroup?.Dimensions.FindByType(MeasurementTypes.Height)?.Value, 0)
+                Width = If(oGroup?.GetWidth(), 0) : Height = If(oGroup?.GetHeight(), 0)
             Case DimensionSets.WindowSet
                 Width = SourceWindowset.Width : Height = SourceWindowset.Height
             Case Else
@@ -421,6 +421,14 @@ Public MustInherit Class NonCS_Pricing
         End Select
         Width = RoundedBy(Width, PrePrecision, PreDirection) : Height = RoundedBy(Height, PrePrecision, PreDirection)
     End Sub
+
+    ''' <summary>The width and height of the common's window group (0 outside a group), as the generator writes the window group's standard pricing variables.</summary>
+    Protected Function GetWindowGroupWidth() As Single
+        Return If(m_Common.GetWindowGroup()?.GetWidth(), 0)
+    End Function
+    Protected Function GetWindowGroupHeight() As Single
+        Return If(m_Common.GetWindowGroup()?.GetHeight(), 0)
+    End Function
 
     ''' <summary>The value rounded to the precision in the direction (Round); a precision of 0 or the direction None leaves it.</summary>
     Private Shared Function RoundedBy(ByVal Value As Single, ByVal Precision As Single, ByVal Direction As RoundingDirections) As Single
