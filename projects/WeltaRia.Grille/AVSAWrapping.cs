@@ -36,6 +36,10 @@ namespace WeltaRia
 
         public int WrapID { get; set; }
 
+        /// <summary>The wrapping's width and height: its "Overall Frame Width" and "Overall Frame Height" questions, as 263's and 093's PK logic set them, 0 without one.</summary>
+        public float GetWidth() => QuestionGroups?.FindQuestion("Overall Frame Width")?.CurrentFloatValue ?? 0;
+        public float GetHeight() => QuestionGroups?.FindQuestion("Overall Frame Height")?.CurrentFloatValue ?? 0;
+
         public virtual void InitDatabaseObjects()
         {
         }

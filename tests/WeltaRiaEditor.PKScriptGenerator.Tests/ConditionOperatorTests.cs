@@ -51,6 +51,26 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.False(ColonialShown(filter, UnitOfWidth(12f)));
         }
 
+        private class Wrapping : WeltaRia.AVSAWrapping { }
+
+        [Fact]
+        public void AWrappingWidthRuleComparesWithTheWrappingsOverallFrameWidth()
+        {
+            var rule = Call<RuleDefinition>("HideColonialWhereWhite");
+            rule.ConditionInformation.WrappingWidth = 72f;
+            rule.ConditionInformation.ConditionTypes.WrappingWidthCondition = ConditionTypes.GreaterThan;
+            var filter = Call<WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering>("CompiledFilter", Call<string>("WindowFilterScript", rule));
+
+            var unit = Call<WeltaRia.AWindow>("Unit", "White");
+            unit.ParentWrapping = new Wrapping();
+            var overall = new WeltaRia.QuestionGroup { BackendName = "Overall Dimensions" };
+            overall.Questions.Add(new WeltaRia.Question { BackendName = "Overall Frame Width", CurrentFloatValue = 72f });
+            unit.ParentWrapping.QuestionGroups.Add(overall);
+            Assert.True(ColonialShown(filter, unit));
+            overall.Questions["Overall Frame Width"].CurrentFloatValue = 96f;
+            Assert.False(ColonialShown(filter, unit));
+        }
+
         [Fact]
         public void ACustomCalculationRuleComparesWithItsWholeValue()
         {
