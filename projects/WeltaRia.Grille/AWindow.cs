@@ -307,6 +307,17 @@ namespace WeltaRia
             return windows;
         }
 
+        /// <summary>The unit's grille application, or that of the unit it belongs to (the editor's rules where sub-units use their unit's grilles).</summary>
+        public AGrilleApp GetGrilleAppFromThisOrParent()
+        {
+            if (Grilleapp != null || ParentWindow == null)
+                return Grilleapp;
+            return ParentWindow.GetGrilleAppFromThisOrParent();
+        }
+
+        /// <summary>The main unit a sub-unit belongs to, as the PK's SharedLibrary.GetMainWindow finds it (a unit is its own).</summary>
+        public AWindow GetMainWindow() => ParentWindow == null ? this : ParentWindow.GetMainWindow();
+
         /// <summary>The unit's grille pattern, or that of the unit it belongs to.</summary>
         public AGrillePattern GetGrillePatternFromThisOrParent()
         {

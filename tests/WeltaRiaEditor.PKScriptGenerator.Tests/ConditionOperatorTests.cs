@@ -71,6 +71,51 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.False(ColonialShown(filter, unit));
         }
 
+        /// <summary>The window filter a template whose sub-unit conditions use their unit's grilles generates for the rule, compiled.</summary>
+        private static WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering SubUnitsUseUnitGrilles(RuleDefinition rule)
+        {
+            var data = new ScriptGeneratorTests.RulesInMemory();
+            data.Template.SubUnitConditionUsesUnitGrilles = true;
+            data.Rules[SimpleRuleTypes.WindowQAFilter] = new RuleDefinitionList { rule };
+            var generator = new SimpleRuleScriptGenerator(new GenerateScriptOptions(), (WeltaRiaEditor.Data.IEditorDataAccess)data.GetTransparentProxy());
+            return Call<WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering>("CompiledFilter", Call<string>("Script", generator.GenerateWindowFilterScript(new System.Version(3, 5, 1020, 0))));
+        }
+
+        private static WeltaRia.AWindow SubUnitOf(WeltaRia.AWindow unit)
+        {
+            var subUnit = Call<WeltaRia.AWindow>("Unit", "White");
+            subUnit.ParentWindow = unit;
+            return subUnit;
+        }
+
+        [Fact]
+        public void AWindowLocationRuleOnASubUnitReadsItsMainUnitsLocation()
+        {
+            var rule = Call<RuleDefinition>("HideColonialWhereWhite");
+            rule.ConditionInformation.WindowLocation = StandardWindowLocations.LeftFlank;
+            var filter = SubUnitsUseUnitGrilles(rule);
+
+            var unit = Call<WeltaRia.AWindow>("Unit", "White");
+            unit.WindowLocation = WeltaRia.StandardWindowLocations.LeftFlank;
+            Assert.False(ColonialShown(filter, SubUnitOf(unit)));
+            unit.WindowLocation = WeltaRia.StandardWindowLocations.RightFlank;
+            Assert.True(ColonialShown(filter, SubUnitOf(unit)));
+        }
+
+        [Fact]
+        public void AGrilleAppRuleOnASubUnitWithoutOneReadsItsUnitsGrilleApp()
+        {
+            var rule = Call<RuleDefinition>("HideColonialWhereWhite");
+            rule.ConditionInformation.Source = new SimpleRuleQuestion { Type = SimpleRuleQuestionTypes.GrilleApp, AnswerValue = "3" };
+            var filter = SubUnitsUseUnitGrilles(rule);
+
+            var unit = Call<WeltaRia.AWindow>("Unit", "White");
+            unit.Grilleapp = new WeltaRia.clsGrilleApp { GAI = 3 };
+            Assert.False(ColonialShown(filter, SubUnitOf(unit)));
+            unit.Grilleapp.GAI = 4;
+            Assert.True(ColonialShown(filter, SubUnitOf(unit)));
+        }
+
         [Fact]
         public void ACustomCalculationRuleComparesWithItsWholeValue()
         {

@@ -20,6 +20,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             public readonly Dictionary<SimpleRuleTypes, List<RuleDefinitionList>> BomRules = new Dictionary<SimpleRuleTypes, List<RuleDefinitionList>>();
             public RuleSupportRecords Support = new RuleSupportRecords { PriceMods = new PriceModList() };
             public string StandardPKVersion = "3.5.1020.0";
+            public TemplateSettings Template = new TemplateSettings();
 
             public RulesInMemory() : base(typeof(IEditorDataAccess)) { }
 
@@ -33,7 +34,7 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
                     case "get_DBAppVersion": result = "3.5.1020.0"; break;
                     case "get_StandardPKVersion": result = StandardPKVersion; break;
                     case "UseDynamicNFRCRatings": args[0] = false; result = false; break;
-                    case "GetTemplateSettings": result = new TemplateSettings(); break;
+                    case "GetTemplateSettings": result = Template; break;
                     case "GetFullRules" when ((System.Reflection.MethodInfo)call.MethodBase).ReturnType == typeof(List<RuleDefinitionList>):
                         result = BomRules.TryGetValue((SimpleRuleTypes)args[0], out List<RuleDefinitionList> bom) ? bom : new List<RuleDefinitionList>();
                         break;
