@@ -395,10 +395,7 @@ Public MustInherit Class NonCS_Pricing
     ''' the common or the group doesn't hold is 0.
     ''' </summary>
     Private Sub SizeOf(ByVal SourceUnit As AWindow, ByVal SourceGlass As Glass, ByVal SourceWindowset As AWindowset, ByVal DimensionSet As DimensionSets, ByVal PrePrecision As Single, ByVal PreDirection As RoundingDirections, ByRef Width As Single, ByRef Height As Single)
-        Dim oUnit As AWindow = SourceUnit
-        Do While oUnit IsNot Nothing AndAlso oUnit.ParentWindow IsNot Nothing
-            oUnit = oUnit.ParentWindow
-        Loop
+        Dim oUnit As AWindow = SourceUnit?.GetMainWindow()
         If SourceWindowset Is Nothing AndAlso oUnit IsNot Nothing Then SourceWindowset = oUnit.ParentWindowset
         Select Case DimensionSet
             Case DimensionSets.OverallRoughOpening, DimensionSets.OverallUnit
