@@ -46,7 +46,8 @@ namespace ZALDETIA.QuoteManagement
         {
             if (appObject.RemoteDataAccessSQL != null)
             {
-                quote.ConfiguratorPreferences = appObject.RemoteDataAccessSQL.GetClientPreferences(quote.ClientID)?.ConfiguratorPreferences;
+                var preferences = appObject.RemoteDataAccessSQL.GetClientPreferences(quote.ClientID)?.ConfiguratorPreferences;
+                quote.ConfiguratorPreferences = preferences?.Count > 0 ? preferences : null;
                 ZALDETIA.HelperClasses.QuotePreferencesHelper.RegenerateQuotePreferencesXml(quote);
             }
         }

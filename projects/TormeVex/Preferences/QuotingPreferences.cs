@@ -41,7 +41,7 @@ namespace TormeVex.Preferences
         public static string GCsTranslationXml { get; set; }
 
 
-        public Preferences.clsPreferencesList ConfiguratorPreferences { get; set; }
+        public Preferences.clsPreferencesList ConfiguratorPreferences { get; set; } = new Preferences.clsPreferencesList();
         public float MarginAmt { get; set; }
         public float MarginPct { get; set; }
         public double Tax1 { get; set; }

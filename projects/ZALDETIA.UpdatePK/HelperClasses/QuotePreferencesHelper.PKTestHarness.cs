@@ -35,7 +35,7 @@ namespace ZALDETIA.HelperClasses
                 quote.DiscountCodePreferences = preferences.DiscountCodes;
             if (preferences.CustomerListPriceCodes != null)
                 quote.CustomerListPriceCodePreferences = preferences.CustomerListPriceCodes;
-            if (preferences.ConfiguratorPreferences != null)
+            if (preferences.ConfiguratorPreferences?.Count > 0)
                 quote.ConfiguratorPreferences = preferences.ConfiguratorPreferences;
         }
     }
