@@ -1,5 +1,6 @@
 using System.Collections.Generic;
 using System;
+using System.Text.RegularExpressions;
 namespace TormeVex
 {
     public class StringHelper
@@ -8,6 +9,18 @@ namespace TormeVex
         public static string ReplacePlusWithSpace(string text)
         {
             return text == null ? null : text.Replace('+', ' ');
+        }
+
+        /// <summary>
+        /// True when the whole text matches the pattern, ignoring case: '*' stands for any run of
+        /// characters, '?' for one (the rule builder's Like wildcards). A null text matches nothing.
+        /// </summary>
+        public static bool WildCardMatch(string text, string pattern)
+        {
+            if (text == null || pattern == null)
+                return false;
+            string regex = "^" + Regex.Escape(pattern).Replace(@"\*", ".*").Replace(@"\?", ".") + "$";
+            return Regex.IsMatch(text, regex, RegexOptions.IgnoreCase | RegexOptions.Singleline);
         }
 
     }

@@ -38,6 +38,17 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         [Fact]
+        public void ASeriesLikeRuleWithWildcardsWithinItsPatternMatchesTheWholeSeries()
+        {
+            var rule = HideColonialWhereSeries(ConditionTypes.Like);
+            rule.ConditionInformation.RuleConditionSearchString = "Al*a ?";
+            var filter = Call<WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering>("CompiledFilter", Call<string>("WindowFilterScript", rule));
+
+            Assert.False(ColonialShown(filter, "alpha 2"));
+            Assert.True(ColonialShown(filter, "Alpha 22"));
+        }
+
+        [Fact]
         public void ASeriesNotLikeRuleOverAllUnitsTestsEachUnitsSeriesAgainstItsPattern()
         {
             var rule = HideColonialWhereSeries(ConditionTypes.NotLike);
