@@ -76,7 +76,7 @@ namespace WeltaRiaEditor.Data
         public static string AddRequiredImports(string script)
         {
             string imports = string.Concat(RequiredReferences
-                .Where(n => !System.Text.RegularExpressions.Regex.IsMatch(script, @"^[ \t]*Imports[ \t]+" + n.Replace(".", @"\.") + @"[ \t]*$", System.Text.RegularExpressions.RegexOptions.Multiline | System.Text.RegularExpressions.RegexOptions.IgnoreCase))
+                .Where(n => !System.Text.RegularExpressions.Regex.IsMatch(script, @"^[ \t]*Imports[ \t]+" + n.Replace(".", @"\.") + @"[ \t]*\r?$", System.Text.RegularExpressions.RegexOptions.Multiline | System.Text.RegularExpressions.RegexOptions.IgnoreCase))
                 .Select(n => "Imports " + n + Environment.NewLine));
             return imports + script;
         }
