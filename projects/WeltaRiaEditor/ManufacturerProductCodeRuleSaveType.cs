@@ -6,13 +6,17 @@ namespace WeltaRiaEditor
         DirectMatch,
         DontSave,
         Found,
-        Group,
-        None,
-        RegexGroup,
-        SaveExplicitValue,
-        SaveGroup,
-        SaveSearchValue,
-        SearchValue,
-        UseValue
+        // One save under the names its readers use: the extra code rule dialog (239) gives DontSave,
+        // SaveSearchValue, SaveExplicitValue and SaveGroup, the rules' run (175) saves for Found, UseValue and
+        // RegexGroup, the rule's load (273) refuses Group on a rule that is no regular expression, and the
+        // configuration's grid (239) shows None, SearchValue, DirectMatch and CaptureGroup.
+        Group = CaptureGroup,
+        None = DontSave,
+        RegexGroup = CaptureGroup,
+        SaveExplicitValue = DirectMatch,
+        SaveGroup = CaptureGroup,
+        SaveSearchValue = Found,
+        SearchValue = Found,
+        UseValue = DirectMatch
     }
 }

@@ -93,6 +93,23 @@ namespace WeltaRiaEditor.Screens.Tests
         }
 
         [Fact]
+        public void AnExtraCodeRegexRuleMadeInItsDialogSavesItsGroupOnceTheConfigurationIsSavedAndRead()
+        {
+            var configuration = new NFRCConfiguration(null);
+            var made = new ManufacturerProductCodeRule { SearchType = ManufacturerProductCodeRuleSearchType.RegEx, SearchValue = @"^LE(\d+)", SaveType = ManufacturerProductCodeRuleSaveType.SaveGroup, SaveValue = "1", ExtraCodeNumber = 2 };
+            using (var dialog = new FormNFRCConfigurationExtraCodeRule(null, made, WeltaRiaEditor.Tests.EditorMemory.Editor(), configuration))
+                configuration.ManufacturerProductCodeRules.Add(dialog.ExtraCodeRule);
+            var rules = new NFRCConfiguration(configuration.XMLText).ManufacturerProductCodeRules;
+            var tester = new FormNFRCTestExtraCodes(null, new System.Collections.Generic.List<string> { "ABC-1" }, rules, null);
+            tester.Show();
+            tester.Controls["cboProductLine"].Text = "ABC-1";
+            tester.Controls["txtCode"].Text = "LE200-X";
+            ((Button)tester.Controls["butTest"]).PerformClick();
+            Assert.Equal(new object[] { "Remainder: LE200-X", "Extra code 2: 200" }, ((ListBox)tester.Controls["lstResults"]).Items.Cast<object>().ToArray());
+            tester.Close();
+        }
+
+        [Fact]
         public void TableExportListsNoTablesWhenItsDatabaseCannotBeReached()
         {
             // The database is this machine's, on a port no server listens on.
