@@ -126,6 +126,33 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void TheShippingSchedulesFilterOfAValueWithoutAnOperatorKeepsTheOrdersLikeIt()
+        {
+            System.Data.DataTable rows = ScreenData.Table("WorkOrderNumber", "ClientName");
+            rows.Rows.Add("5001", "Smith");
+            rows.Rows.Add("5002", "Jones");
+            m_oData.Procedures["GetOrdersWithStatusFiltered"] = rows;
+            m_oData.Procedures["LoadSearchFilter"] = ScreenData.Table("Serialization");
+            Form schedule = (Form)m_oWindow.OpenScreen("Shipping/Shipping Schedule");
+            schedule.Hide();
+            Find<CheckBox>(schedule, "ckxSONumber").Checked = true;
+            Find<TextBox>(schedule, "txtSONumber1").Text = "5000";
+            MessageBoxCloser.Answer(() => typeof(Button).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(Find<Button>(schedule, "buttonSearch"), new object[] { System.EventArgs.Empty }), dialog => DialogResult.OK);
+            ShippingScheduleControl control = Find<ShippingScheduleControl>(schedule, "shippingScheduleControl1");
+
+            MessageBoxCloser.Answer(() => control.ApplyFilterFillData(false), dialog =>
+            {
+                DataGridView grid = (DataGridView)dialog.Controls.Find("grdFilters", true).Single();
+                grid.Rows.Cast<DataGridViewRow>().Single(r => (string)r.Cells[0].Value == "Client Name").Cells[1].Value = "'sm%'";
+                return DialogResult.OK;
+            });
+
+            ListViewItem[] listed = (ListViewItem[])typeof(ShippingScheduleControl).GetField("m_oListViewItemList", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(control);
+            Assert.Equal(new[] { "5001" }, listed.Select(i => ((ZALDETIA.View.WorkOrderViewTag)i.Tag).WorkOrderNumber));
+            schedule.Dispose();
+        }
+
+        [Fact]
         public void TheShippingSchedulesHeaderClickSortsTheFoundOrdersByThatColumnAndASecondClickReverses()
         {
             // Column 8 of the default view is the line number (LI #, a number).

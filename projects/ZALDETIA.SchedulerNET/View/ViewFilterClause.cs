@@ -16,6 +16,9 @@ namespace ZALDETIA.View
         public static bool Matches(string clause, string value, Type columnType)
         {
             Match match = Clause.Match(clause ?? string.Empty);
+            // a clause without an operator of its own is a LIKE, as 288's SetAutomaticOperand writes it
+            if (!match.Success)
+                match = Clause.Match("LIKE " + clause);
             if (!match.Success)
                 return true;
             string op = Regex.Replace(match.Groups[1].Value.ToUpperInvariant(), @"\s+", " ");
