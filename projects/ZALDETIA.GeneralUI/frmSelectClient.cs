@@ -10,8 +10,8 @@ using ZALDETIA.IDataAccess;
 namespace ZALDETIA.GeneralUI
 {
     /// <summary>
-    /// The client search (163's favorites window, 272's test harness): clients whose name holds the
-    /// text typed (a * stands for any text), from the server's database, or, once Initialized for a
+    /// The client search (163's favorites window, 272's test harness): clients whose whole name is the
+    /// text typed (a * stands for any text; 173's LIKE), from the server's database, or, once Initialized for a
     /// user who is not the manufacturer, from that user's clients through the quote service. OK keeps
     /// the chosen one.
     /// </summary>
@@ -66,7 +66,7 @@ namespace ZALDETIA.GeneralUI
                 m_oRemoteDataAccess.GetClientsForUser(m_gUserID, false, false, ref userClients);
                 clients = new ClientSearchInformationList();
                 foreach (NameGUID client in userClients)
-                    if (Regex.IsMatch(client.Name ?? string.Empty, Regex.Escape(txtSearch.Text).Replace(@"\*", ".*"), RegexOptions.IgnoreCase))
+                    if (txtSearch.Text.Length == 0 || Regex.IsMatch(client.Name ?? string.Empty, "^" + Regex.Escape(txtSearch.Text).Replace(@"\*", ".*") + "$", RegexOptions.IgnoreCase))
                         clients.Add(new ClientSearchInformation { ClientID = client.ID, ClientName = client.Name });
             }
             lstClients.DataSource = clients;
