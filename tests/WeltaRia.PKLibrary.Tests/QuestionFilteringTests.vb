@@ -155,6 +155,46 @@ Public Class QuestionFilteringTests
     End Sub
 
     <Fact>
+    Public Sub TheHardwareFilterTranslatesA54LockToThe54InchLockHeight()
+        Dim filter = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1005", "WindowQuestionFiltering_Hardware_Accessories", 0), WeltaRia.PKLibrary.WindowQuestionFiltering_Hardware_Accessories)
+        Using database As New LocalDatabase()
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            asUnit.DataAccess = database.Open()
+            Dim tree As New System.Data.DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Casement", 0)
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            asUnit.PropertyBag = New System.Collections.Hashtable
+            Dim windowset As New Windowset With {.Name = "Casement", .DisplayName = "Casement"}
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            asUnit.SeriesName = "Classic Series"
+            ' An order translated from PK version 13: the "54 Lock" answer moves to the lock height.
+            Dim unitGroup As New QuestionGroup With {.BackendName = "Unit"}
+            unitGroup.Questions.Add(New Question With {.BackendName = "Translate Helper", .QuestionType = QuestionTypes.StringQuestion, .CurrentStringValue = "13"})
+            asUnit.QuestionGroups.Add(unitGroup)
+            Dim hardware As New QuestionGroup With {.BackendName = "Hardware-Accessories"}
+            Dim lock54 As New Question With {.BackendName = "54 Lock", .QuestionType = QuestionTypes.Standard_Question}
+            lock54.Answers.Add(New Answer With {.BackendName = "Yes", .Visible = True})
+            lock54.CurrentAnswer = lock54.Answers(0)
+            hardware.Questions.Add(lock54)
+            ' The answers as the PK's own checks name them (053, 255: "54"" Lock Height").
+            Dim lockHeight As New Question With {.BackendName = "Lock Height", .QuestionType = QuestionTypes.Standard_Question, .Visible = True}
+            lockHeight.Answers.Add(New Answer With {.BackendName = "Standard", .Visible = True})
+            lockHeight.Answers.Add(New Answer With {.BackendName = "54"" Lock Height", .Visible = True})
+            lockHeight.CurrentAnswer = lockHeight.Answers(0)
+            hardware.Questions.Add(lockHeight)
+            asUnit.QuestionGroups.Add(hardware)
+
+            filter.Filter(unit)
+
+            Assert.Equal("54"" Lock Height", lockHeight.CurrentAnswer.BackendName)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ThePerformanceFilterHidesAnOtherShapesRatingsButShowsItsDescription()
         Dim filter = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1001", "WindowQuestionFiltering_Performance", 0), WeltaRia.PKLibrary.WindowQuestionFiltering_Performance)
         Using database As New LocalDatabase()
