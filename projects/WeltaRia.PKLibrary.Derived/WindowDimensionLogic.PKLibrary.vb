@@ -12,7 +12,7 @@ Partial Public Class WindowDimensionLogic
     ''' <summary>
     ''' The unit's next larger standard size: the smallest visible call width and call height whose
     ''' box size (the call size plus the frame add-on to standard) holds the unit's box size. Its
-    ''' nominal size names the two call sizes ("2-6 x 5-0"), or is "Oversized" when no call size
+    ''' nominal size names the two call sizes ("2-6x5-0", as 250's pricing reads "2-8x6-8"), or is "Oversized" when no call size
     ''' holds the unit, which then keeps its own size. Each glass grows with the box, sharing the
     ''' growth with the glass beside it (width) or above and below it (height); index 0 is the top.
     ''' </summary>
@@ -28,7 +28,7 @@ Partial Public Class WindowDimensionLogic
             BoxWidth = SourceWindow.Width
             BoxHeight = SourceWindow.Height
         Else
-            NominalSize = CallWidth.DisplayName & " x " & CallHeight.DisplayName
+            NominalSize = CallWidth.DisplayName & "x" & CallHeight.DisplayName
             BoxWidth = CallWidth.FloatValue + AddWidth
             BoxHeight = CallHeight.FloatValue + AddHeight
         End If

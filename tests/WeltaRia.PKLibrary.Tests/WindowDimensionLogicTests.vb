@@ -41,8 +41,9 @@ Public Class WindowDimensionLogicTests
         asUnit.glass.Add(New Glass With {.StartX = 2, .StartY = 2, .Width = 25, .Height = 26})
         asUnit.glass.Add(New Glass With {.StartX = 2, .StartY = 30, .Width = 25, .Height = 26})
         Dim unitGroup As New QuestionGroup With {.BackendName = "Unit", .Name = "Unit"}
+        ' The nominal sizes as the PK's own pricing and filters read them (250, 252, 243: "2-8x6-8", "Oversized").
         Dim nominal As New Question With {.BackendName = "Nominal Size"}
-        For Each size In {"2-6 x 5-0", "3-0 x 5-0", "Oversized"}
+        For Each size In {"2-6x5-0", "3-0x5-0", "Oversized"}
             nominal.Answers.Add(New Answer With {.BackendName = size, .DisplayName = size})
         Next
         unitGroup.Questions.Add(nominal)
@@ -58,7 +59,7 @@ Public Class WindowDimensionLogicTests
 
         logic.GetType().GetMethod("GetNextLargerSizeInformation").Invoke(logic, aParams)
 
-        Assert.Equal("2-6 x 5-0", aParams(1))
+        Assert.Equal("2-6x5-0", aParams(1))
         Assert.Equal(30.0F, aParams(2))
         Assert.Equal(60.0F, aParams(3))
         ' One wider, the added 1 1/2 shared by the two sashes.
@@ -67,7 +68,7 @@ Public Class WindowDimensionLogicTests
 
         ' Filling the window set answers each unit's nominal size with it.
         logic.AfterWindowSetFillWindows(unit.ParentWindowset)
-        Assert.Equal("2-6 x 5-0", unit.QuestionGroups("Unit").Questions("Nominal Size").CurrentAnswer.BackendName)
+        Assert.Equal("2-6x5-0", unit.QuestionGroups("Unit").Questions("Nominal Size").CurrentAnswer.BackendName)
 
         ' Wider than every call width: oversized, at its own size.
         DirectCast(unit, AWindow).Width = 40

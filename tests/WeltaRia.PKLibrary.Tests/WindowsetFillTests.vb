@@ -30,7 +30,7 @@ Public Class WindowsetFillTests
 
             Assert.False(windowset.Dimensions("Facing").Visible)
             Assert.Equal(30.0F, DirectCast(unit, AWindow).Dimensions("Frame Width").Value)
-            Assert.Equal("2-6 x 5-0", unit.QuestionGroups("Unit").Questions("Nominal Size").CurrentAnswer.BackendName)
+            Assert.Equal("2-6x5-0", unit.QuestionGroups("Unit").Questions("Nominal Size").CurrentAnswer.BackendName)
         End Using
     End Sub
 
