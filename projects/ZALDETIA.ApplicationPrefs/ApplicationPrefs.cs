@@ -11,8 +11,11 @@ namespace ZALDETIA.ApplicationPrefs
 
         private const string FILENAME = "ApplicationPrefs.xml";
 
-        /// <summary>The folder the preferences file is kept in, with its trailing separator; set at start-up.</summary>
-        public static string PreferencesDirectory { get; set; } = string.Empty;
+        /// <summary>
+        /// The folder the preferences file (and 016's PKCacheMRU.dat) is kept in, with its trailing separator: the
+        /// program's folder, where the local database is, unless a terminal-server login sets the user's profile folder (020).
+        /// </summary>
+        public static string PreferencesDirectory { get; set; } = System.AppDomain.CurrentDomain.BaseDirectory;
 
         /// <summary>Each report's last chosen options XML, by report ID; null until one is saved.</summary>
         public ReportSettingsList SelectedReportSettings { get; set; }

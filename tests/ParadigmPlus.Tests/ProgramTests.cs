@@ -129,21 +129,25 @@ namespace ParadigmPlus.Tests
         [Fact]
         public void TheReportOptionsSavedInAnEarlierSessionAreTheSignedInUsers()
         {
-            ZALDETIA.ApplicationPrefs.ApplicationPrefs.PreferencesDirectory = m_sData + Path.DirectorySeparatorChar;
+            // The earlier session was started from another folder than this one: the preferences stay in the program's folder.
+            string sCurrent = Environment.CurrentDirectory;
             try
             {
                 Guid gReport = Guid.NewGuid();
                 var oEarlier = new ZALDETIA.ApplicationPrefs.ApplicationPrefs { SelectedReportSettings = new ZALDETIA.ApplicationPrefs.ReportSettingsList() };
                 oEarlier.SelectedReportSettings.SetReportSettings(gReport, "<Options Copies=\"2\" />");
+                Environment.CurrentDirectory = m_sData;
                 oEarlier.Save();
 
+                Environment.CurrentDirectory = Path.GetTempPath();
                 LoginState eState;
                 clsApplicationObject oAppObject = Program.SignIn(new clsApplicationConfiguration(null), "demo", "s3cret", out eState);
                 Assert.Equal("<Options Copies=\"2\" />", oAppObject.User.ApplicationPreferences.SelectedReportSettings[gReport]);
             }
             finally
             {
-                ZALDETIA.ApplicationPrefs.ApplicationPrefs.PreferencesDirectory = string.Empty;
+                Environment.CurrentDirectory = sCurrent;
+                File.Delete(Path.Combine(ProgramFolder, "ApplicationPrefs.xml"));
             }
         }
 
