@@ -21,6 +21,8 @@ namespace WeltaRia.ClientApplication
         [STAThread]
         public static int Main(string[] args)
         {
+            // As 036's and 045's programs: the client folder is the current one, where the programming points read their settings by name.
+            System.IO.Directory.SetCurrentDirectory(System.IO.Path.GetDirectoryName(typeof(Program).Assembly.Location));
             string sUserName = args.Length > 0 ? args[0] : string.Empty;
             string sPassword = args.Length > 1 ? args[1] : string.Empty;
             bool bQuiet = Array.IndexOf(args, "CS") > 1 || Array.IndexOf(args, "SyncInternalUsers") > 1;

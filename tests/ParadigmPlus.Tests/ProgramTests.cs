@@ -66,9 +66,20 @@ namespace ParadigmPlus.Tests
         [Fact]
         public void ColdStartSignsInAndRunsTheConfiguredProgrammingPoints()
         {
-            Assert.Equal(0, Program.Main(new[] { "demo", "s3cret", "CS" }));
+            // Started from another folder, the programming points still read their settings by name from the client folder (as 232's do).
+            string sCurrent = Environment.CurrentDirectory;
+            Environment.CurrentDirectory = m_sData;
+            try
+            {
+                Assert.Equal(0, Program.Main(new[] { "demo", "s3cret", "CS" }));
+            }
+            finally
+            {
+                Environment.CurrentDirectory = sCurrent;
+            }
             Assert.Equal(m_gUser, LaunchRecorder.SignedInUser);
             Assert.True(LaunchRecorder.Security.Contains("OwnQuotes") && LaunchRecorder.Security.Contains("CopyQuotes"));
+            Assert.True(LaunchRecorder.SettingsFound);
         }
 
         [Fact]
@@ -356,6 +367,8 @@ namespace ParadigmPlus.Tests
         {
             SignedInUser = launchInfo.AppObject.User.UserID;
             Security = launchInfo.AppObject.User.SecurityXML;
+            SettingsFound = File.Exists("BraberenIP.config");
         }
+        public static bool SettingsFound;
     }
 }
