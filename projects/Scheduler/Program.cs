@@ -45,6 +45,8 @@ namespace ZALDETIA.SchedulerNET
         public static string Start(string[] args, string folder, out FormScheduler mainWindow)
         {
             mainWindow = null;
+            // The client folder is the current one, where the scheduler's parts read their settings by name (159's, 203's MilenixSettings.config.enc).
+            Directory.SetCurrentDirectory(folder);
             AlternateMPLoginProcessData loginData = new AlternateMPLoginProcessData(args);
             try
             {

@@ -17,6 +17,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         private readonly string m_sFolder = Path.Combine(Path.GetTempPath(), "scheduler-start-" + Guid.NewGuid().ToString("N"));
         private readonly string m_sData = Path.Combine(Path.GetTempPath(), "scheduler-webservices-" + Guid.NewGuid().ToString("N"));
         private readonly HttpListener m_oServer;
+        private readonly string m_sCurrent = Environment.CurrentDirectory;
 
         public StartTests()
         {
@@ -33,6 +34,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         public void Dispose()
         {
             m_oServer.Close();
+            Environment.CurrentDirectory = m_sCurrent;
             Directory.Delete(m_sFolder, true);
             Directory.Delete(m_sData, true);
         }
@@ -46,6 +48,11 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Null(error);
             using (window)
                 Assert.Contains("Schedules/Work Calendar", window.Screens);
+            // Started from another folder, the bin logic reads the Milenix settings of the client folder by name (159).
+            new Encryption().Encrypt("<CONFIGURATION><GlobalSettings /><Applications><Application Key=\"FensaZa\"><Settings Debug=\"true\" /></Application></Applications></CONFIGURATION>",
+                Path.Combine(m_sFolder, "MilenixSettings.config.enc"));
+            FensaZa.loadConfig();
+            Assert.True(FensaZa.getDebugFlag());
         }
 
         [Fact]
