@@ -66,9 +66,20 @@ namespace ParadigmPlus.Tests
         [Fact]
         public void ColdStartSignsInAndRunsTheConfiguredProgrammingPoints()
         {
-            Assert.Equal(0, Program.Main(new[] { "demo", "s3cret", "CS" }));
+            // Started from another folder, the programming points still read their settings by name from the client folder (as 232's do).
+            string sCurrent = Environment.CurrentDirectory;
+            Environment.CurrentDirectory = m_sData;
+            try
+            {
+                Assert.Equal(0, Program.Main(new[] { "demo", "s3cret", "CS" }));
+            }
+            finally
+            {
+                Environment.CurrentDirectory = sCurrent;
+            }
             Assert.Equal(m_gUser, LaunchRecorder.SignedInUser);
             Assert.True(LaunchRecorder.Security.Contains("OwnQuotes") && LaunchRecorder.Security.Contains("CopyQuotes"));
+            Assert.True(LaunchRecorder.SettingsFound);
         }
 
         [Fact]
@@ -129,21 +140,25 @@ namespace ParadigmPlus.Tests
         [Fact]
         public void TheReportOptionsSavedInAnEarlierSessionAreTheSignedInUsers()
         {
-            ZALDETIA.ApplicationPrefs.ApplicationPrefs.PreferencesDirectory = m_sData + Path.DirectorySeparatorChar;
+            // The earlier session was started from another folder than this one: the preferences stay in the program's folder.
+            string sCurrent = Environment.CurrentDirectory;
             try
             {
                 Guid gReport = Guid.NewGuid();
                 var oEarlier = new ZALDETIA.ApplicationPrefs.ApplicationPrefs { SelectedReportSettings = new ZALDETIA.ApplicationPrefs.ReportSettingsList() };
                 oEarlier.SelectedReportSettings.SetReportSettings(gReport, "<Options Copies=\"2\" />");
+                Environment.CurrentDirectory = m_sData;
                 oEarlier.Save();
 
+                Environment.CurrentDirectory = Path.GetTempPath();
                 LoginState eState;
                 clsApplicationObject oAppObject = Program.SignIn(new clsApplicationConfiguration(null), "demo", "s3cret", out eState);
                 Assert.Equal("<Options Copies=\"2\" />", oAppObject.User.ApplicationPreferences.SelectedReportSettings[gReport]);
             }
             finally
             {
-                ZALDETIA.ApplicationPrefs.ApplicationPrefs.PreferencesDirectory = string.Empty;
+                Environment.CurrentDirectory = sCurrent;
+                File.Delete(Path.Combine(ProgramFolder, "ApplicationPrefs.xml"));
             }
         }
 
@@ -352,6 +367,8 @@ namespace ParadigmPlus.Tests
         {
             SignedInUser = launchInfo.AppObject.User.UserID;
             Security = launchInfo.AppObject.User.SecurityXML;
+            SettingsFound = File.Exists("BraberenIP.config");
         }
+        public static bool SettingsFound;
     }
 }
