@@ -11,7 +11,7 @@ namespace ZALDETIA.GeneralUI
 {
     /// <summary>
     /// The client search (163's favorites window, 272's test harness): clients whose name holds the
-    /// text typed (a * stands for any text), from the server's database, or, once Initialized for a
+    /// text typed (a * stands for any text), among all the server database's clients, or, once Initialized for a
     /// user who is not the manufacturer, from that user's clients through the quote service. OK keeps
     /// the chosen one.
     /// </summary>
@@ -59,7 +59,7 @@ namespace ZALDETIA.GeneralUI
         {
             ClientSearchInformationList clients;
             if (m_oRemoteDataAccess == null)
-                clients = m_oRemoteDataAccessSQL.GetAllClientIDsNamesIIDs(string.Empty, txtSearch.Text, m_bOnlyParentClients, Guid.Empty);
+                clients = m_oRemoteDataAccessSQL.GetClientSearchResults(new ClientSearchOptions { NameSearchString = txtSearch.Text, OnlyParentClients = m_bOnlyParentClients, IsManufacturer = true });
             else
             {
                 NameGUIDList userClients = new NameGUIDList();
