@@ -94,6 +94,36 @@ namespace WeltaRia.BusinessLogic.Tests
             }
         }
 
+        /// <summary>
+        /// The steps of the step set the PK picks show, in their order, the shown questions their members
+        /// name by question ID; a step none of whose questions is shown is left out.
+        /// </summary>
+        [Fact]
+        public void TheStepsShowTheQuestionsTheirMembersName()
+        {
+            var glass = new Question { BackendName = "Glass", QuestionID = Guid.NewGuid() };
+            var color = new Question { BackendName = "Color", QuestionID = Guid.NewGuid() };
+            Execute("INSERT INTO StepSets VALUES (5, '5 series parts')",
+                "INSERT INTO Steps VALUES (1, 5, 'Glass', 2)", "INSERT INTO Steps VALUES (2, 5, 'Color', 1)", "INSERT INTO Steps VALUES (3, 5, 'Size', 3)",
+                "INSERT INTO StepMembers (StepID, DisplayOrder, QuestionID, QuestionType) VALUES (1, 1, '" + glass.QuestionID + "', 0)",
+                "INSERT INTO StepMembers (StepID, DisplayOrder, QuestionID, QuestionType) VALUES (2, 1, '" + color.QuestionID + "', 0)",
+                "INSERT INTO StepMembers (StepID, DisplayOrder, QuestionID, QuestionType) VALUES (3, 1, '" + Guid.NewGuid() + "', 0)");
+            using (var data = Open())
+            {
+                var group = GroupOfOneWindow(data, WindowsetModelHooksTests.Library(WindowsetModelHooksTests.BuildOutput), 7);
+                group.WebContext = WebConfiguratorContext.e5SeriesPartConfigurator;
+                ((AWindowset)group.WindowSets[0]).ParentWindowGroup = group;
+                var sections = new System.Collections.Generic.List<QuestionSectionInformation> { new QuestionSectionInformation { SubQuestions =
+                    new System.Collections.Generic.List<QuestionInformation> { new QuestionInformation { Question = glass }, new QuestionInformation { Question = color } } } };
+
+                var steps = StepHelper.GetActiveStepsFromQandA(sections, BusinessLogicDEC.GetStepsForConfiguration(group, null, null), true, null);
+
+                Assert.Equal(new[] { "Color", "Glass" }, steps.Steps.ConvertAll(s => s.Name));
+                Assert.Same(color, Assert.Single(steps.Steps[0].Questions));
+                Assert.Same(glass, Assert.Single(steps.Steps[1].Questions));
+            }
+        }
+
         /// <summary>A copy may be mulled at a site only when the site's unit includes the copied window set.</summary>
         [Fact]
         public void ACopyMullsOnlyWhereItIsIncluded()

@@ -9,7 +9,7 @@ namespace WeltaRia.BusinessLogic
     {
         /// <summary>
         /// The steps of the step set, in their display order, each with the shown questions it names
-        /// (by back-end name, in the step's order); a step none of whose questions is shown is left
+        /// (by question ID, as the step set's members name them, in the step's order); a step none of whose questions is shown is left
         /// out. None without a step set.
         /// </summary>
         public static StepSetInformation GetActiveStepsFromQandA(System.Collections.Generic.List<QuestionSectionInformation> sections,
@@ -27,7 +27,7 @@ namespace WeltaRia.BusinessLogic
                 var active = new StepInformation { ID = step.ID, Name = step.Name };
                 foreach (var stepQuestion in step.Questions.OrderBy(q => q.DisplayOrder))
                 {
-                    active.Questions.AddRange(shown.Where(q => string.Equals(q.BackendName, stepQuestion.BackendName, StringComparison.OrdinalIgnoreCase)));
+                    active.Questions.AddRange(shown.Where(q => string.Equals(q.QuestionID.ToString(), stepQuestion.QuestionID, StringComparison.OrdinalIgnoreCase)));
                 }
 
                 if (active.Questions.Count > 0)
