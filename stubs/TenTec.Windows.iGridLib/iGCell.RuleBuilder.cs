@@ -93,7 +93,7 @@ namespace TenTec.Windows.iGridLib
             Row.EnsureVisible();
         }
 
-        private iGDropDownList DropDownList()
+        internal iGDropDownList DropDownList()
         {
             foreach (iGCellStyle style in new[] { Style, Row.CellStyle, Col.CellStyle })
             {

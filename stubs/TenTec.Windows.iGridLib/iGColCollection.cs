@@ -15,7 +15,7 @@ namespace TenTec.Windows.iGridLib
         /// <summary>A text column under the key, headed by the text, that the user can't sort.</summary>
         private static DataGridViewColumn NewTextColumn(string key, string text)
         {
-            return new DataGridViewTextBoxColumn { Name = key, HeaderText = text, SortMode = DataGridViewColumnSortMode.NotSortable };
+            return new DataGridViewTextBoxColumn { Name = key, HeaderText = text, SortMode = DataGridViewColumnSortMode.NotSortable, CellTemplate = new iGrid.TextCell() };
         }
 
         /// <summary>Adds one column a pattern: a check box column for a Check style, else a text

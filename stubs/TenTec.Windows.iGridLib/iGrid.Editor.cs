@@ -1,8 +1,8 @@
 // Members of the iGrid stand-in (see iGrid.cs) that 239's entry door question assignment and
 // nomenclature mapping report call: the current cell's change, the row header, and the settings
-// of a column's cell style that a typed text meets (the drop-down's item of that text, the value
-// type, what an empty text stands for); a drop-down value shows as its item's text; a check
-// cell's edit toggles its value.
+// of a column's cell style that a typed text meets (the drop-down's item of that text, the cell's
+// own drop-down first, the value type, what an empty text stands for); a drop-down value shows as
+// its item's text; a check cell's edit toggles its value.
 using System;
 using System.Windows.Forms;
 
@@ -69,7 +69,7 @@ namespace TenTec.Windows.iGridLib
                     return;
                 e.Value = style.EmptyStringAs == iGEmptyStringAs.DBNull ? DBNull.Value : null;
             }
-            else if (style.DropDownControl is iGDropDownList list)
+            else if (new iGCell(this, m_oGrid.Rows[e.RowIndex].Cells[e.ColumnIndex]).DropDownList() is iGDropDownList list)
             {
                 iGDropDownListItem item = list.GetItemByText(text) as iGDropDownListItem;
                 if (item == null)
@@ -100,12 +100,27 @@ namespace TenTec.Windows.iGridLib
         {
             if (e.RowIndex < 0 || e.ColumnIndex < 0 || e.Value == null)
                 return;
-            iGCellStyle style = iGCol.Of(this, m_oGrid.Columns[e.ColumnIndex]).CellStyle;
-            iGDropDownListItem item = style == null || !(style.DropDownControl is iGDropDownList list) ? null : list.GetItemByValue(e.Value, false) as iGDropDownListItem;
+            iGDropDownListItem item = !(new iGCell(this, m_oGrid.Rows[e.RowIndex].Cells[e.ColumnIndex]).DropDownList() is iGDropDownList list) ? null : list.GetItemByValue(e.Value, false) as iGDropDownListItem;
             if (item != null)
             {
                 e.Value = item.Text;
                 e.FormattingApplied = true;
+            }
+        }
+
+        /// <summary>
+        /// The stand-in's text cell: a commit's text is parsed as the grid's column styles say (Mono's grid
+        /// parses it through the cell alone and raises no CellParsing), else as a text cell parses it.
+        /// </summary>
+        internal class TextCell : DataGridViewTextBoxCell
+        {
+            public override object ParseFormattedValue(object formattedValue, DataGridViewCellStyle cellStyle, System.ComponentModel.TypeConverter formattedValueTypeConverter, System.ComponentModel.TypeConverter valueTypeConverter)
+            {
+                DataGridViewCellParsingEventArgs e = new DataGridViewCellParsingEventArgs(RowIndex, ColumnIndex, formattedValue, ValueType, cellStyle);
+                iGrid grid = DataGridView == null ? null : DataGridView.Parent as iGrid;
+                if (grid != null && grid.m_bColStylesHooked)
+                    grid.OnGridCellParsing(DataGridView, e);
+                return e.ParsingApplied ? e.Value : base.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter);
             }
         }
     }

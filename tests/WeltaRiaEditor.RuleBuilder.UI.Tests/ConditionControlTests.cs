@@ -66,6 +66,30 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
         }
 
         [Fact]
+        public void AWindowLocationChosenInTheConditionsValueCellIsSavedAsThatLocation()
+        {
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.PriceModifier, GroupName = "Mulls", PriceModType = PriceModTypes.PerMull, ActionInformation = new PricingRuleAction(),
+                ConditionInformation = new SimpleRule { WindowLocation = StandardWindowLocations.LeftFlank } };
+            var form = new Forms.RuleDetailsForm(false, WeltaRiaEditor.Tests.EditorMemory.Editor());
+            form.Show();
+            form.SourceRuleDefinition = rule;
+            var grid = (iGrid)form.Controls.Find("iGridConditions", true).Single();
+            iGRow condition = grid.Rows.Single(row => row.Type == iGRowType.Data);
+            Assert.Equal("Left flank", condition.Cells["Value"].Text);
+
+            // The user picks Center from the cell's drop-down: its text is what the cell takes.
+            var cells = (DataGridView)grid.Controls[0];
+            cells.CurrentCell = cells.Rows[condition.Index].Cells["Value"];
+            cells.BeginEdit(true);
+            cells.EditingControl.Text = "Center";
+            cells.EndEdit();
+
+            Assert.Null(MessageBoxCloser.Run(() => ((Button)form.Controls.Find("btnSave", true).Single()).PerformClick()));
+            Assert.Equal(DialogResult.OK, form.DialogResult);
+            Assert.Equal(StandardWindowLocations.Center, rule.ConditionInformation.WindowLocation);
+        }
+
+        [Fact]
         public void AFreeTextQuestionLikeRowKeepsItsPatternAsTheAnswerTheGeneratorReads()
         {
             var rule = new RuleDefinition { RuleType = SimpleRuleTypes.PriceModifier, GroupName = "Mulls", PriceModType = PriceModTypes.PerMull, ActionInformation = new PricingRuleAction(),
