@@ -360,7 +360,7 @@ namespace ZALDETIA.VendorControl
             System.Collections.ArrayList reports = m_oDataAccess.GetReports(SchedulerActiveReportTypes.AutoGenerateInterCompanyPurchaseOrders, null);
             if (reports.Count > 0)
             {
-                TormeVex.ActiveReport blankReport = new TormeVex.ActiveReport();
+                SchedulerActiveReport blankReport = new SchedulerActiveReport();
                 blankReport.ID = "0";
                 blankReport.Name = string.Empty;
                 reports.Insert(0, blankReport);

@@ -73,7 +73,9 @@ namespace ZALDETIA.SchedulerNET.Tests
 
         public override List<FreeOnBoard> GetAllFreeOnBoard() { return new List<FreeOnBoard>(); }
 
-        public override ArrayList GetAllScheduleActiveReports(bool WithDefinition, clsUser User, SchedulerActiveReportTypes Type) { return new ArrayList(); }
+        public List<SchedulerActiveReport> Reports = new List<SchedulerActiveReport>();
+
+        public override ArrayList GetAllScheduleActiveReports(bool WithDefinition, clsUser User, SchedulerActiveReportTypes Type) { return new ArrayList(Reports); }
 
         public override ArrayList GetAllInventoryItemGroupsTreeView() { return new ArrayList(); }
 
@@ -190,6 +192,21 @@ namespace ZALDETIA.SchedulerNET.Tests
             Find<TextBox>(editor, "txtMaxPOTotalCost").Text = "";
             Click(editor, "tsbtnSave");
             Assert.Equal(decimal.MaxValue, m_oData.Vendors[7].MaxTotalPOCost);
+        }
+
+        [Fact]
+        public void TheReportOfAVendorsAutomaticPurchaseOrdersIsShownAndTheOneChosenIsSaved()
+        {
+            m_oData.Reports.Add(new SchedulerActiveReport { ID = "12", Name = "Intercompany PO" });
+            m_oData.Reports.Add(new SchedulerActiveReport { ID = "15", Name = "Intercompany PO by line" });
+            m_oData.Vendors[7].AutoPTOPurchaseOrderReportID = 12;
+            AddEditVendor editor = OpenVendor(7);
+            ComboBox reports = Find<ComboBox>(editor, "cboAutoPTOPurchaseOrdersReport");
+            Assert.Equal("Intercompany PO", reports.Text);
+
+            reports.SelectedIndex = 2;
+            Click(editor, "tsbtnSave");
+            Assert.Equal(15, m_oData.Vendors[7].AutoPTOPurchaseOrderReportID);
         }
 
         [Fact]
