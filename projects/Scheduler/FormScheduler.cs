@@ -166,6 +166,7 @@ namespace ZALDETIA.SchedulerNET
                 return null;
             if (form != null)
             {
+                CloseOnDialogResult(form, form);
                 form.Show(this);
             }
             else
@@ -178,6 +179,21 @@ namespace ZALDETIA.SchedulerNET
                 Text = m_oConfig.GetApplicationName + " - " + Key.Substring(Key.IndexOf('/') + 1);
             }
             return screen;
+        }
+
+        /// <summary>
+        /// The screens' Close and Cancel buttons end them through their DialogResult, which closes only a
+        /// form shown modally: beside this window, such a button closes its form (unless its handler took the result back).
+        /// </summary>
+        private static void CloseOnDialogResult(Form form, Control parent)
+        {
+            foreach (Control control in parent.Controls)
+            {
+                Button button = control as Button;
+                if (button != null && button.DialogResult != DialogResult.None)
+                    button.Click += (sender, e) => { if (!form.IsDisposed && form.DialogResult != DialogResult.None) form.Close(); };
+                CloseOnDialogResult(form, control);
+            }
         }
     }
 }

@@ -603,6 +603,17 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
         }
 
+        [Fact]
+        public void AScreensCloseButtonClosesIt()
+        {
+            using (Form queue = (Form)m_oWindow.OpenScreen("Schedules/Monitor Complete Queue"))
+            {
+                Find<Button>(queue, "btnClose").PerformClick();
+
+                Assert.True(queue.IsDisposed);
+            }
+        }
+
         private static void Scan(Control form, string code)
         {
             TextBox scanner = Find<TextBox>(form, "txtInput");
