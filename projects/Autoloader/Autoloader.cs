@@ -171,10 +171,10 @@ namespace ZALDETIA.Autoloader
             }
         }
 
-        /// <summary>Runs a delegate of the status window on its thread; its result, or null without a window (or once it is canceled and closed).</summary>
+        /// <summary>Runs a delegate of the status window on its thread; its result, or null without a window (or once it is canceled, or closed by its box: the download goes on).</summary>
         private object RunDelegateOnThreadedUI(AutoloaderStatus threadedUI, Delegate method, params object[] args)
         {
-            if (threadedUI == null || method == null || threadedUI.Canceled)
+            if (threadedUI == null || method == null || threadedUI.Canceled || (threadedUI.UICreated && !threadedUI.IsHandleCreated))
                 return null;
             return threadedUI.InvokeRequired ? threadedUI.Invoke(method, args) : method.DynamicInvoke(args);
         }

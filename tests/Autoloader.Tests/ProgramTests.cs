@@ -399,6 +399,26 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         [Fact]
+        public void Run_ItsStatusWindowClosedByItsBox_GoesOnWithTheDownload()
+        {
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            byte[] content = new byte[3000000];
+            new Random(1).NextBytes(content);
+            // The window is closed by its box once the first chunk is on its way: that records Cancel as its result alone (116).
+            System.Threading.Thread closer = new System.Threading.Thread(() =>
+            {
+                for (int i = 0; i < 600 && (Status() == null || !Status().UICreated || !File.Exists(Path.Combine(m_sRoot, "Temp", "a.txt"))); i++)
+                    System.Threading.Thread.Sleep(50);
+                Status().Invoke(new Action(Status().Close));
+            });
+            closer.Start();
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", Convert.ToBase64String(content), true, 1, new[] { "BC", "1" }));
+            closer.Join();
+            Assert.Equal(System.Windows.Forms.DialogResult.Cancel, Status().StatusResult);
+            Assert.Equal(Convert.ToBase64String(content), File.ReadAllText(Path.Combine(m_sRoot, "Temp", "a.txt")));
+        }
+
+        [Fact]
         public void Run_CanceledFromItsStatusWindow_StopsTheDownload()
         {
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
