@@ -38,6 +38,14 @@ namespace ZALDETIA.SchedulerNET
             Controls.Add(panelScreen);
             Controls.Add(menuScreens);
             MainMenuStrip = menuScreens;
+            // Mono raises no closing events on the screens beside a closing window: each closes first, through its
+            // own save, question or clean-up, and one kept open keeps this window open.
+            FormClosing += (sender, e) =>
+            {
+                foreach (Form screen in OwnedForms)
+                    screen.Close();
+                e.Cancel = Array.Exists(OwnedForms, screen => !screen.IsDisposed);
+            };
 
             AddScreen("Schedules", "Monitor Complete Queue", () => { FormMonitorCompleteQueue form = new FormMonitorCompleteQueue(); form.Initialize(m_oDataAccess); return form; });
             AddScreen("Schedules", "Work Calendar", () => { FormWorkCalendar form = new FormWorkCalendar(); form.Initialize(m_oDataAccess); return form; });

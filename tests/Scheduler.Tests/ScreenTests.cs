@@ -614,6 +614,18 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
         }
 
+        [Fact]
+        public void ClosingTheMainWindowClosesTheScreensBesideItThroughTheirOwnClose()
+        {
+            Form request = (Form)m_oWindow.OpenScreen("Bar Coding/Inventory Request");
+
+            m_oWindow.Close();
+
+            // The inventory request keeps its location for the next opening as it closes.
+            Assert.True(request.IsDisposed);
+            Assert.True(m_oData.SavedPreferences.ContainsKey(ScanPreferencesEnum.InventoryRequest));
+        }
+
         private static void Scan(Control form, string code)
         {
             TextBox scanner = Find<TextBox>(form, "txtInput");
