@@ -38,6 +38,14 @@ namespace ZALDETIA.SchedulerNET
             Controls.Add(panelScreen);
             Controls.Add(menuScreens);
             MainMenuStrip = menuScreens;
+            // Mono raises no closing events on the screens beside a closing window: each closes first, through its
+            // own save, question or clean-up, and one kept open keeps this window open.
+            FormClosing += (sender, e) =>
+            {
+                foreach (Form screen in OwnedForms)
+                    screen.Close();
+                e.Cancel = Array.Exists(OwnedForms, screen => !screen.IsDisposed);
+            };
 
             AddScreen("Schedules", "Monitor Complete Queue", () => { FormMonitorCompleteQueue form = new FormMonitorCompleteQueue(); form.Initialize(m_oDataAccess); return form; });
             AddScreen("Schedules", "Work Calendar", () => { FormWorkCalendar form = new FormWorkCalendar(); form.Initialize(m_oDataAccess); return form; });
@@ -166,6 +174,7 @@ namespace ZALDETIA.SchedulerNET
                 return null;
             if (form != null)
             {
+                CloseOnDialogResult(form, form);
                 form.Show(this);
             }
             else
@@ -178,6 +187,21 @@ namespace ZALDETIA.SchedulerNET
                 Text = m_oConfig.GetApplicationName + " - " + Key.Substring(Key.IndexOf('/') + 1);
             }
             return screen;
+        }
+
+        /// <summary>
+        /// The screens' Close and Cancel buttons end them through their DialogResult, which closes only a
+        /// form shown modally: beside this window, such a button closes its form (unless its handler took the result back).
+        /// </summary>
+        private static void CloseOnDialogResult(Form form, Control parent)
+        {
+            foreach (Control control in parent.Controls)
+            {
+                Button button = control as Button;
+                if (button != null && button.DialogResult != DialogResult.None)
+                    button.Click += (sender, e) => { if (!form.IsDisposed && form.DialogResult != DialogResult.None) form.Close(); };
+                CloseOnDialogResult(form, control);
+            }
         }
     }
 }
