@@ -138,7 +138,7 @@ namespace ZALDETIA.SchedulerNET
 
         private static IViewTag WorkOrderTag(DataRow Row)
         {
-            return new WorkOrderViewTag { WorkOrderNumber = Convert.ToString(Row["WorkOrderNumber"]) };
+            return new WorkOrderViewTag { WorkOrderNumber = Convert.ToString(Row["WorkOrderNumber"]), Number = Convert.ToString(Row["WorkOrderNumber"]) };
         }
 
         private static IViewTag AssemblyTag(DataRow Row)

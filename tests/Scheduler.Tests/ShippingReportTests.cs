@@ -27,6 +27,8 @@ namespace ZALDETIA.SchedulerNET.Tests
 
         protected override DataTable Query(string procedure, params object[] parameters)
         {
+            if (procedure == "GetOrdersWithStatus")
+                Writes.Add("orders numbered " + parameters[1]);
             DataTable rows;
             if (Procedures.TryGetValue(procedure, out rows))
                 return rows;

@@ -151,6 +151,32 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void TheShippingSchedulesReportsOfItsOrdersReadThoseOrdersByNumber()
+        {
+            System.Data.DataTable rows = ScreenData.Table("WorkOrderNumber");
+            rows.Rows.Add("5001");
+            rows.Rows.Add("5002");
+            m_oData.Procedures["GetOrdersWithStatusFiltered"] = rows;
+            m_oData.Procedures["GetOrdersWithStatus"] = ScreenData.Table("WorkOrderNumber");
+            m_oData.SchedulerConfiguration.ReportDataSourcePath = m_sFolder;
+            Form schedule = (Form)m_oWindow.OpenScreen("Shipping/Shipping Schedule");
+            schedule.Hide();
+            Find<CheckBox>(schedule, "ckxSONumber").Checked = true;
+            Find<TextBox>(schedule, "txtSONumber1").Text = "5000";
+            MessageBoxCloser.Answer(() => typeof(Button).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(Find<Button>(schedule, "buttonSearch"), new object[] { System.EventArgs.Empty }), dialog => DialogResult.OK);
+            m_oData.Writes.Clear();
+
+            // The Reports item hands the chosen orders' tags (ShippingScheduleControl.SelectedOrders) to 286's ViewReporting;
+            // Mono's list holds no rows to select (113's virtual list), so the schedule's listed tags are handed as 287 hands them.
+            ViewReporting reporting = new ViewReporting(m_oData, Find<ShippingScheduleControl>(schedule, "shippingScheduleControl1").View,
+                Find<ShippingScheduleControl>(schedule, "shippingScheduleControl1").GetAllItems, false, m_oData.SchedulerConfiguration, "planner");
+            reporting.AdvancedPrintReportsForView(new System.Collections.ArrayList { new SchedulerActiveReport { Name = "Orders", GenerateDataSourceOnly = true } });
+
+            Assert.Equal(new[] { "orders numbered 5001,5002" }, m_oData.Writes);
+            schedule.Dispose();
+        }
+
+        [Fact]
         public void TheShippingSchedulesRowsKeepTheListsTextColour()
         {
             // 287 passes -1, the "no start date column" of the schedules' GetFontColor, as the rows' font colour.
