@@ -56,7 +56,8 @@ namespace ZALDETIA.SchedulerNET
             Execute("SaveSearchFilter", "@Serialization", Serialization, "@ViewID", ViewID, "@Delete", Delete, "@Tab", (int)Tab);
         }
 
-        /// <summary>With a saved search filter, NewView is a copy of View holding it and View becomes that copy; else NewView is View.</summary>
+        /// <summary>With a saved search filter, NewView is a copy of View holding it and View becomes that copy; else NewView is View.
+        /// The saved filter holds no rows: the copy keeps View's rows, whose tags the shipping schedule matches by reference.</summary>
         public virtual void CreateNewView(ref IView View, ref IView NewView, string SearchFilter)
         {
             NewView = View;
@@ -64,6 +65,7 @@ namespace ZALDETIA.SchedulerNET
             {
                 NewView = View.CloneMe();
                 NewView.LoadSerialization(SearchFilter);
+                NewView.ViewItems = View.ViewItems;
                 View = NewView;
             }
         }

@@ -151,6 +151,33 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void TheShippingSchedulesFilterAppliedOverItsSavedFilterKeepsTheFoundOrdersTheFilterLetsThrough()
+        {
+            System.Data.DataTable rows = ScreenData.Table("WorkOrderNumber", "LIWorkOrderNumber");
+            rows.Rows.Add("5001", "5001");
+            rows.Rows.Add("5002", "5002");
+            m_oData.Procedures["GetOrdersWithStatusFiltered"] = rows;
+            m_oData.Procedures["LoadSearchFilter"] = ScreenData.Table("Serialization");
+            Form schedule = (Form)m_oWindow.OpenScreen("Shipping/Shipping Schedule");
+            schedule.Hide();
+            Find<CheckBox>(schedule, "ckxSONumber").Checked = true;
+            Find<TextBox>(schedule, "txtSONumber1").Text = "5000";
+            MessageBoxCloser.Answer(() => typeof(Button).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(Find<Button>(schedule, "buttonSearch"), new object[] { System.EventArgs.Empty }), dialog => DialogResult.OK);
+            ShippingScheduleControl control = Find<ShippingScheduleControl>(schedule, "shippingScheduleControl1");
+            // The filter the last Apply Filter saved (SaveSearchFilter keeps the view without its rows).
+            ZALDETIA.View.IView saved = control.View.CloneMe();
+            saved.Fields[Enumerable.Range(0, saved.Fields.Count).First(k => ((ZALDETIA.View.ViewItem)control.View.ViewItems[0]).Fields[k].Value == "5001")].Filters.Add("= '5001'");
+            saved.SearchFilter = true;
+            m_oData.Procedures["LoadSearchFilter"].Rows.Add(saved.GetSerialization(false));
+
+            MessageBoxCloser.Answer(() => control.ApplyFilterFillData(false), dialog => DialogResult.OK);
+
+            ListViewItem[] listed = (ListViewItem[])typeof(ShippingScheduleControl).GetField("m_oListViewItemList", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(control);
+            Assert.Equal(new[] { "5001" }, listed.Select(i => ((ZALDETIA.View.WorkOrderViewTag)i.Tag).WorkOrderNumber));
+            schedule.Dispose();
+        }
+
+        [Fact]
         public void TheShippingSchedulesReportsOfItsOrdersReadThoseOrdersByNumber()
         {
             System.Data.DataTable rows = ScreenData.Table("WorkOrderNumber");
