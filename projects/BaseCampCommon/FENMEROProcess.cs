@@ -51,10 +51,14 @@ namespace BaseCampCommon
             return oResult;
         }
 
-        /// <summary>Always in double quotes: Mono reads an apostrophe or backslash outside them as a shell would.</summary>
+        /// <summary>
+        /// Always in double quotes: Mono reads an apostrophe or backslash outside them as a shell would.
+        /// A double quote inside, and the backslashes before one or before the closing quote, are
+        /// escaped (both Windows and Mono read them back so), else the value ended there or ran on.
+        /// </summary>
         private static string Quote(string Value)
         {
-            return "\"" + Value + "\"";
+            return "\"" + System.Text.RegularExpressions.Regex.Replace(Value, "(\\\\*)(\"|$)", m => m.Groups[1].Value + m.Groups[1].Value + (m.Groups[2].Length > 0 ? "\\\"" : "")) + "\"";
         }
 
         /// <summary>The Windows path as this machine names it (a new process does not see Mono's path mapping).</summary>

@@ -91,7 +91,8 @@ namespace BaseCampService.Tests
         /// <summary>
         /// Once started, the service cold starts each client of ClientConfig.config.enc whose version
         /// allows it: its ParadigmPlus.exe run with the client's user, password and "CS" (a user name
-        /// with an apostrophe, which Mono's command line reads as a quote, as it is).
+        /// with an apostrophe, which Mono's command line reads as a quote, and a password with a double
+        /// quote and a closing backslash, as they are).
         /// </summary>
         [Fact]
         public void ServiceStartColdStartsEachClient()
@@ -107,7 +108,7 @@ namespace BaseCampService.Tests
             File.WriteAllText(sProgram, "#!/bin/sh\necho \"$@\" > \"$(dirname \"$0\")/args.txt\"\n");
             System.Diagnostics.Process.Start("chmod", "+x " + sProgram).WaitForExit();
             ClientConfigList oClients = new ClientConfigList();
-            oClients.Add(new ClientConfig { Location = sClient + "\\ParadigmPlus.exe", ClientName = "Demo", UserName = "o'brien", Password = "secret" });
+            oClients.Add(new ClientConfig { Location = sClient + "\\ParadigmPlus.exe", ClientName = "Demo", UserName = "o'brien", Password = "se\"cret\\" });
             oClients.WriteConfig(Path.Combine(sAppPath, "ClientConfig.config.enc"));
 
             MainService oService = new MainService(new LogFile(Path.Combine(Path.Combine(sAppPath, "ServiceLogs"), "error.log")), sAppPath);
@@ -117,7 +118,7 @@ namespace BaseCampService.Tests
                 Thread.Sleep(100);
             typeof(ServiceBase).GetMethod("OnStop", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, null);
 
-            Assert.Equal("o'brien secret CS", File.Exists(sArgs) ? File.ReadAllText(sArgs).Trim() : null);
+            Assert.Equal("o'brien se\"cret\\ CS", File.Exists(sArgs) ? File.ReadAllText(sArgs).Trim() : null);
             Directory.Delete(sAppPath, true);
         }
 
