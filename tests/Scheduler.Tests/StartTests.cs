@@ -112,6 +112,19 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Contains("Autoloader is missing", error);
         }
 
+        /// <summary>Without SkipAutoloader the folder's Autoloader runs first with the user and password as they are.</summary>
+        [Fact]
+        public void TheFoldersAutoloaderRunsFirstWithTheUserAndPassword()
+        {
+            string autoloader = Path.Combine(m_sFolder, "Autoloader.exe");
+            File.WriteAllText(autoloader, "#!/bin/sh\necho \"$@\" > \"$(dirname \"$0\")/args.txt\"\n");
+            System.Diagnostics.Process.Start("chmod", "+x " + autoloader).WaitForExit();
+            FormScheduler window;
+            Program.Start(new[] { "planner", "se\"cret\\", "_" }, m_sFolder, out window);
+
+            Assert.Equal("planner se\"cret\\", File.ReadAllText(Path.Combine(m_sFolder, "args.txt")).Trim());
+        }
+
         [Fact]
         public void ACredentialsServerThatDoesNotAnswerStopsTheStart()
         {
