@@ -165,14 +165,30 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                 target.SelectedDetailDrawingChanged += (s, e) => action.SelectedDetailDrawingUpdated(target.SelectedDetailDrawing);
                 return new BaseControl[] { target, action };
             }
+            // The lists these controls leave to their host are filled before a rule loads into them.
             if (type == SimpleRuleTypes.EntryDoorGlassImageLocation || type == SimpleRuleTypes.SwitchEntryDoorGroup)
-                return new BaseControl[] { new EntryDoorActionControl() };
+            {
+                var entryDoor = new EntryDoorActionControl { ShowEntryDoorGroups = type == SimpleRuleTypes.SwitchEntryDoorGroup };
+                foreach (KeyValuePair<string, int> group in _appObject.DataAccess.GetEntryDoorGroupNames())
+                    entryDoor.AvailableEntryDoorGroupIDs.Add(group);
+                return new BaseControl[] { entryDoor };
+            }
             if (type == SimpleRuleTypes.WindowTransform)
                 return new BaseControl[] { new TransformActionControl() };
             if (type == SimpleRuleTypes.SwitchPriceBook)
-                return new BaseControl[] { new SwitchPriceBookControl() };
+            {
+                var priceBooks = new SwitchPriceBookControl();
+                foreach (NameID priceBook in _appObject.DataAccess.GetPriceBookNames())
+                    priceBooks.AvailablePriceBookIDs.Add(priceBook);
+                return new BaseControl[] { priceBooks };
+            }
             if (type == SimpleRuleTypes.Steps)
-                return new BaseControl[] { new StepsActionControl() };
+            {
+                var steps = new StepsActionControl();
+                foreach (KeyValuePair<string, int> stepSet in _appObject.DataAccess.GetStepSetNames())
+                    steps.AvailableSteps.Add(stepSet);
+                return new BaseControl[] { steps };
+            }
 
             // The Q&A rules: a grille target for the grille application and pattern rules, else a
             // question target; a setting action for the Q&A setting and display property rules,

@@ -182,5 +182,65 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 }
             }
         }
+            [Fact]
+        public void ASwitchPriceBookRuleOpensOnItsPriceBookAmongTheCatalogsAndSavesTheOneChosen()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetPriceBookNames"] = new TormeVex.NameValue.NameIDList { new TormeVex.NameValue.NameID { ID = 3, Name = "Retail" }, new TormeVex.NameValue.NameID { ID = 5, Name = "Dealer" } };
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.SwitchPriceBook, ActionInformation = new PricingRuleAction { TargetPriceBookID = 5 } };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(rule, ref loadErrors);
+                var books = host.Controls.OfType<TargetActionConditionRuleControls.ActionControls.SwitchPriceBookControl>().Single();
+                Assert.Equal(5, books.SelectedPriceBookID);
+
+                ((ComboBox)form.Controls.Find("cbxPriceBooks", true).Single()).SelectedValue = 3;
+                var saveErrors = new RuleDetailSaveErrorManager();
+                Assert.True(host.SaveDetailsToRule(rule, ref saveErrors));
+                Assert.Equal(3, ((PricingRuleAction)rule.ActionInformation).TargetPriceBookID);
+            }
+        }
+
+        [Fact]
+        public void AStoredStepsRuleOpensOnItsStepSet()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetStepSetNames"] = new[] { new KeyValuePair<string, int>("Casement steps", 2), new KeyValuePair<string, int>("Door steps", 4) };
+            var rule = new RuleDefinition { RuleID = 9, RuleType = SimpleRuleTypes.Steps, ActionInformation = new ActionInformation { StepSetID = 4 } };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+
+                Assert.True(host.LoadRuleDetails(rule, ref loadErrors), string.Join(", ", loadErrors.ErrorMessages));
+                Assert.Equal(4, ((ComboBox)form.Controls.Find("cbxStepSet", true).Single()).SelectedValue);
+            }
+        }
+
+        [Fact]
+        public void AnEntryDoorRuleShowsTheChoiceItsTypeSets()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetEntryDoorGroupNames"] = new[] { new KeyValuePair<string, int>("Fiberglass", 6), new KeyValuePair<string, int>("Steel", 8) };
+            var glass = new RuleDefinition { RuleType = SimpleRuleTypes.EntryDoorGlassImageLocation, ActionInformation = new EntryDoorRuleAction { GlassLocation = GlassImageLocation.BehindSlab } };
+            var group = new RuleDefinition { RuleType = SimpleRuleTypes.SwitchEntryDoorGroup, ActionInformation = new EntryDoorRuleAction { TargetEntryDoorGroupID = 8 } };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(glass, ref loadErrors);
+                var behind = (RadioButton)form.Controls.Find("radBehindSlab", true).Single();
+                Assert.True(behind.Checked && behind.Visible);
+                Assert.False(form.Controls.Find("cbxEntryDoorGroups", true).Single().Visible);
+
+                host.LoadRuleDetails(group, ref loadErrors);
+                var groups = (ComboBox)form.Controls.Find("cbxEntryDoorGroups", true).Single();
+                Assert.True(groups.Visible);
+                Assert.False(form.Controls.Find("radBehindSlab", true).Single().Visible);
+                Assert.Equal(8, groups.SelectedValue);
+            }
+        }
     }
 }
