@@ -196,7 +196,16 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
             // targeted.
             bool grille = DisplayPropertyOverrideRuleHelper.IsDisplayPropertyOverrideGrilleRule(type) || type == SimpleRuleTypes.GrilleAppAndPatternFilter
                 || type == SimpleRuleTypes.GrilleAppDefault || type == SimpleRuleTypes.GrillePatternDefault;
-            BaseControl targetControl = grille ? (BaseControl)new GrilleTargetControl() : new QnATargetControl();
+            BaseControl targetControl = new QnATargetControl();
+            if (grille)
+            {
+                var grilles = new GrilleTargetControl();
+                foreach (NameID app in _appObject.DataAccess.GetGrilleAppNames())
+                    grilles.AvailableGrilleApps.Add(app);
+                foreach (NameID pattern in _appObject.DataAccess.GetGrillePatternNames())
+                    grilles.AvailableGrillePatterns.Add(pattern);
+                targetControl = grilles;
+            }
             var question = targetControl as QnATargetControl;
             if (RuleDefinition.IsQASettingRule(type) || DisplayPropertyOverrideRuleHelper.IsDisplayPropertyOverrideRule(type) || DisplayPropertyOverrideRuleHelper.IsDisplayPropertyOverrideGrilleRule(type))
             {

@@ -242,5 +242,20 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 Assert.Equal(8, groups.SelectedValue);
             }
         }
+            [Fact]
+        public void AGrilleFilterRuleOpensOnItsGrilleApp()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetGrilleAppNames"] = new TormeVex.NameValue.NameIDList { new TormeVex.NameValue.NameID { ID = 11, Name = "Colonial" }, new TormeVex.NameValue.NameID { ID = 12, Name = "Prairie" } };
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.GrilleAppAndPatternFilter, ActionInformation = new ActionInformation { Action = SRActions.Hide } };
+            rule.ActionInformation.TargetQuestion = new SimpleRuleQuestion { Type = SimpleRuleQuestionTypes.GrilleApp, AnswerValue = "12" };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(rule, ref loadErrors);
+                Assert.Equal(12, ((ComboBox)form.Controls.Find("cbxGrilleApp", true).Single()).SelectedValue);
+            }
+        }
     }
 }
