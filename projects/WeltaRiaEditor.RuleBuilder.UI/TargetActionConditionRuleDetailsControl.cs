@@ -174,7 +174,20 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                 return new BaseControl[] { entryDoor };
             }
             if (type == SimpleRuleTypes.WindowTransform)
-                return new BaseControl[] { new TransformActionControl() };
+            {
+                // All of the catalog's, inactive ones included, as the drawing offsets form lists them.
+                var transform = new TransformActionControl();
+                IEditorDataAccess data = _appObject.DataAccess;
+                foreach (KeyValuePair<string, ProductTypes> productType in data.GetProductTypes(false))
+                    transform.AvailableProductTypes.Add(productType);
+                foreach (KeyValuePair<string, WindowTypes> shape in data.GetShapes(false))
+                    transform.AvailableShapes.Add(shape);
+                foreach (KeyValuePair<string, int> series in data.GetSeries(false))
+                    transform.AvailableSeries.Add(series);
+                foreach (KeyValuePair<string, ProductConfigurations> productConfig in data.GetProductConfigurations(false))
+                    transform.AvailableProductConfig.Add(productConfig);
+                return new BaseControl[] { transform };
+            }
             if (type == SimpleRuleTypes.SwitchPriceBook)
             {
                 var priceBooks = new SwitchPriceBookControl();

@@ -257,5 +257,19 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 Assert.Equal(12, ((ComboBox)form.Controls.Find("cbxGrilleApp", true).Single()).SelectedValue);
             }
         }
+            [Fact]
+        public void ATransformRuleOpensOnItsShapeAmongTheCatalogs()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetShapes"] = new[] { new KeyValuePair<string, WindowTypes>("Circle", WindowTypes.FullCircle), new KeyValuePair<string, WindowTypes>("Octagon", WindowTypes.Octagon) };
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.WindowTransform, ActionInformation = new ActionInformation { TargetProductType = ProductTypes.NotSpecified, TargetBaseProductType = ProductTypes.NotSpecified, TargetShape = WindowTypes.Octagon } };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(rule, ref loadErrors);
+                Assert.Equal(WindowTypes.Octagon, ((ComboBox)form.Controls.Find("cbxShape", true).Single()).SelectedValue);
+            }
+        }
     }
 }
