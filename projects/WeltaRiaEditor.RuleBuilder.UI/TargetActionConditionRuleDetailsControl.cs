@@ -154,6 +154,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                 var action = new DrawingParameterValueActionControl();
                 action.Initialize(_appObject.DataAccess);
                 target.SelectedDrawingParameterChanged += (s, e) => action.SourceParameter = target.GetSelectedParameter();
+                // The parameters of the parametric the rule belongs to, as the rule view reads them.
+                target.SetSourceParametric(_appObject.DataAccess.GetDrawingParametric(rule.ParametricID));
                 return new BaseControl[] { target, action };
             }
             if (type == SimpleRuleTypes.DetailDrawing)

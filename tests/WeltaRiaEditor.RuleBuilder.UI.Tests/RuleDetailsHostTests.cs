@@ -271,5 +271,23 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 Assert.Equal(WindowTypes.Octagon, ((ComboBox)form.Controls.Find("cbxShape", true).Single()).SelectedValue);
             }
         }
+            [Fact]
+        public void ADrawingParameterRuleOpensOnItsParameterAmongItsParametricsParameters()
+        {
+            var parametric = new DrawingParametric();
+            parametric.Parameters.Add(new DrawingParametricParameter { ID = 3, Name = "Width" });
+            parametric.Parameters.Add(new DrawingParametricParameter { ID = 4, Name = "Height" });
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetDrawingParametric"] = parametric;
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.SetDrawingParameterValue, ParametricID = 7, ActionInformation = new SetParameterValueDrawingRuleAction { DrawingParameter = parametric.Parameters[1] } };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(rule, ref loadErrors);
+                Assert.Equal(4, ((ComboBox)form.Controls.Find("cbxDrawingParameter", true).Single()).SelectedValue);
+                Assert.Contains(data.Calls, c => c.MethodName == "GetDrawingParametric" && Equals(c.Args[0], 7));
+            }
+        }
     }
 }
