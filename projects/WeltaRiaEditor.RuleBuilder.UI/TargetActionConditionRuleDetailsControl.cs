@@ -154,6 +154,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                 var action = new DrawingParameterValueActionControl();
                 action.Initialize(_appObject.DataAccess);
                 target.SelectedDrawingParameterChanged += (s, e) => action.SourceParameter = target.GetSelectedParameter();
+                // The parameters of the parametric the rule belongs to, as the rule view reads them.
+                target.SetSourceParametric(_appObject.DataAccess.GetDrawingParametric(rule.ParametricID));
                 return new BaseControl[] { target, action };
             }
             if (type == SimpleRuleTypes.DetailDrawing)
@@ -165,14 +167,43 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                 target.SelectedDetailDrawingChanged += (s, e) => action.SelectedDetailDrawingUpdated(target.SelectedDetailDrawing);
                 return new BaseControl[] { target, action };
             }
+            // The lists these controls leave to their host are filled before a rule loads into them.
             if (type == SimpleRuleTypes.EntryDoorGlassImageLocation || type == SimpleRuleTypes.SwitchEntryDoorGroup)
-                return new BaseControl[] { new EntryDoorActionControl() };
+            {
+                var entryDoor = new EntryDoorActionControl { ShowEntryDoorGroups = type == SimpleRuleTypes.SwitchEntryDoorGroup };
+                foreach (KeyValuePair<string, int> group in _appObject.DataAccess.GetEntryDoorGroupNames())
+                    entryDoor.AvailableEntryDoorGroupIDs.Add(group);
+                return new BaseControl[] { entryDoor };
+            }
             if (type == SimpleRuleTypes.WindowTransform)
-                return new BaseControl[] { new TransformActionControl() };
+            {
+                // All of the catalog's, inactive ones included, as the drawing offsets form lists them.
+                var transform = new TransformActionControl();
+                IEditorDataAccess data = _appObject.DataAccess;
+                foreach (KeyValuePair<string, ProductTypes> productType in data.GetProductTypes(false))
+                    transform.AvailableProductTypes.Add(productType);
+                foreach (KeyValuePair<string, WindowTypes> shape in data.GetShapes(false))
+                    transform.AvailableShapes.Add(shape);
+                foreach (KeyValuePair<string, int> series in data.GetSeries(false))
+                    transform.AvailableSeries.Add(series);
+                foreach (KeyValuePair<string, ProductConfigurations> productConfig in data.GetProductConfigurations(false))
+                    transform.AvailableProductConfig.Add(productConfig);
+                return new BaseControl[] { transform };
+            }
             if (type == SimpleRuleTypes.SwitchPriceBook)
-                return new BaseControl[] { new SwitchPriceBookControl() };
+            {
+                var priceBooks = new SwitchPriceBookControl();
+                foreach (NameID priceBook in _appObject.DataAccess.GetPriceBookNames())
+                    priceBooks.AvailablePriceBookIDs.Add(priceBook);
+                return new BaseControl[] { priceBooks };
+            }
             if (type == SimpleRuleTypes.Steps)
-                return new BaseControl[] { new StepsActionControl() };
+            {
+                var steps = new StepsActionControl();
+                foreach (KeyValuePair<string, int> stepSet in _appObject.DataAccess.GetStepSetNames())
+                    steps.AvailableSteps.Add(stepSet);
+                return new BaseControl[] { steps };
+            }
 
             // The Q&A rules: a grille target for the grille application and pattern rules, else a
             // question target; a setting action for the Q&A setting and display property rules,
@@ -180,7 +211,16 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
             // targeted.
             bool grille = DisplayPropertyOverrideRuleHelper.IsDisplayPropertyOverrideGrilleRule(type) || type == SimpleRuleTypes.GrilleAppAndPatternFilter
                 || type == SimpleRuleTypes.GrilleAppDefault || type == SimpleRuleTypes.GrillePatternDefault;
-            BaseControl targetControl = grille ? (BaseControl)new GrilleTargetControl() : new QnATargetControl();
+            BaseControl targetControl = new QnATargetControl();
+            if (grille)
+            {
+                var grilles = new GrilleTargetControl();
+                foreach (NameID app in _appObject.DataAccess.GetGrilleAppNames())
+                    grilles.AvailableGrilleApps.Add(app);
+                foreach (NameID pattern in _appObject.DataAccess.GetGrillePatternNames())
+                    grilles.AvailableGrillePatterns.Add(pattern);
+                targetControl = grilles;
+            }
             var question = targetControl as QnATargetControl;
             if (RuleDefinition.IsQASettingRule(type) || DisplayPropertyOverrideRuleHelper.IsDisplayPropertyOverrideRule(type) || DisplayPropertyOverrideRuleHelper.IsDisplayPropertyOverrideGrilleRule(type))
             {

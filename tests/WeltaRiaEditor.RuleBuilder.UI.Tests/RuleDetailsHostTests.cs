@@ -182,5 +182,112 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
                 }
             }
         }
+            [Fact]
+        public void ASwitchPriceBookRuleOpensOnItsPriceBookAmongTheCatalogsAndSavesTheOneChosen()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetPriceBookNames"] = new TormeVex.NameValue.NameIDList { new TormeVex.NameValue.NameID { ID = 3, Name = "Retail" }, new TormeVex.NameValue.NameID { ID = 5, Name = "Dealer" } };
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.SwitchPriceBook, ActionInformation = new PricingRuleAction { TargetPriceBookID = 5 } };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(rule, ref loadErrors);
+                var books = host.Controls.OfType<TargetActionConditionRuleControls.ActionControls.SwitchPriceBookControl>().Single();
+                Assert.Equal(5, books.SelectedPriceBookID);
+
+                ((ComboBox)form.Controls.Find("cbxPriceBooks", true).Single()).SelectedValue = 3;
+                var saveErrors = new RuleDetailSaveErrorManager();
+                Assert.True(host.SaveDetailsToRule(rule, ref saveErrors));
+                Assert.Equal(3, ((PricingRuleAction)rule.ActionInformation).TargetPriceBookID);
+            }
+        }
+
+        [Fact]
+        public void AStoredStepsRuleOpensOnItsStepSet()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetStepSetNames"] = new[] { new KeyValuePair<string, int>("Casement steps", 2), new KeyValuePair<string, int>("Door steps", 4) };
+            var rule = new RuleDefinition { RuleID = 9, RuleType = SimpleRuleTypes.Steps, ActionInformation = new ActionInformation { StepSetID = 4 } };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+
+                Assert.True(host.LoadRuleDetails(rule, ref loadErrors), string.Join(", ", loadErrors.ErrorMessages));
+                Assert.Equal(4, ((ComboBox)form.Controls.Find("cbxStepSet", true).Single()).SelectedValue);
+            }
+        }
+
+        [Fact]
+        public void AnEntryDoorRuleShowsTheChoiceItsTypeSets()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetEntryDoorGroupNames"] = new[] { new KeyValuePair<string, int>("Fiberglass", 6), new KeyValuePair<string, int>("Steel", 8) };
+            var glass = new RuleDefinition { RuleType = SimpleRuleTypes.EntryDoorGlassImageLocation, ActionInformation = new EntryDoorRuleAction { GlassLocation = GlassImageLocation.BehindSlab } };
+            var group = new RuleDefinition { RuleType = SimpleRuleTypes.SwitchEntryDoorGroup, ActionInformation = new EntryDoorRuleAction { TargetEntryDoorGroupID = 8 } };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(glass, ref loadErrors);
+                var behind = (RadioButton)form.Controls.Find("radBehindSlab", true).Single();
+                Assert.True(behind.Checked && behind.Visible);
+                Assert.False(form.Controls.Find("cbxEntryDoorGroups", true).Single().Visible);
+
+                host.LoadRuleDetails(group, ref loadErrors);
+                var groups = (ComboBox)form.Controls.Find("cbxEntryDoorGroups", true).Single();
+                Assert.True(groups.Visible);
+                Assert.False(form.Controls.Find("radBehindSlab", true).Single().Visible);
+                Assert.Equal(8, groups.SelectedValue);
+            }
+        }
+            [Fact]
+        public void AGrilleFilterRuleOpensOnItsGrilleApp()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetGrilleAppNames"] = new TormeVex.NameValue.NameIDList { new TormeVex.NameValue.NameID { ID = 11, Name = "Colonial" }, new TormeVex.NameValue.NameID { ID = 12, Name = "Prairie" } };
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.GrilleAppAndPatternFilter, ActionInformation = new ActionInformation { Action = SRActions.Hide } };
+            rule.ActionInformation.TargetQuestion = new SimpleRuleQuestion { Type = SimpleRuleQuestionTypes.GrilleApp, AnswerValue = "12" };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(rule, ref loadErrors);
+                Assert.Equal(12, ((ComboBox)form.Controls.Find("cbxGrilleApp", true).Single()).SelectedValue);
+            }
+        }
+            [Fact]
+        public void ATransformRuleOpensOnItsShapeAmongTheCatalogs()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetShapes"] = new[] { new KeyValuePair<string, WindowTypes>("Circle", WindowTypes.FullCircle), new KeyValuePair<string, WindowTypes>("Octagon", WindowTypes.Octagon) };
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.WindowTransform, ActionInformation = new ActionInformation { TargetProductType = ProductTypes.NotSpecified, TargetBaseProductType = ProductTypes.NotSpecified, TargetShape = WindowTypes.Octagon } };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(rule, ref loadErrors);
+                Assert.Equal(WindowTypes.Octagon, ((ComboBox)form.Controls.Find("cbxShape", true).Single()).SelectedValue);
+            }
+        }
+            [Fact]
+        public void ADrawingParameterRuleOpensOnItsParameterAmongItsParametricsParameters()
+        {
+            var parametric = new DrawingParametric();
+            parametric.Parameters.Add(new DrawingParametricParameter { ID = 3, Name = "Width" });
+            parametric.Parameters.Add(new DrawingParametricParameter { ID = 4, Name = "Height" });
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetDrawingParametric"] = parametric;
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.SetDrawingParameterValue, ParametricID = 7, ActionInformation = new SetParameterValueDrawingRuleAction { DrawingParameter = parametric.Parameters[1] } };
+            using (var form = new Form())
+            {
+                var host = Host(data, form);
+                var loadErrors = new RuleDetailLoadErrorManager();
+                host.LoadRuleDetails(rule, ref loadErrors);
+                Assert.Equal(4, ((ComboBox)form.Controls.Find("cbxDrawingParameter", true).Single()).SelectedValue);
+                Assert.Contains(data.Calls, c => c.MethodName == "GetDrawingParametric" && Equals(c.Args[0], 7));
+            }
+        }
     }
 }
