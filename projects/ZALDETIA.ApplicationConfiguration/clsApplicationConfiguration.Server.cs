@@ -18,7 +18,7 @@ namespace ZALDETIA.ApplicationConfiguration
         /// <summary>The search fields the sold-to search covers, as the configuration lists them.</summary>
         public string EnableSoldToSearch { get; set; } = string.Empty;
 
-        public string CommentRoomFieldTitle { get; set; }
+        public string CommentRoomFieldTitle { get; set; } = "Comment/Room";
         public bool IncludeIncompletePaymentsInTotals { get; set; }
         /// <summary>The client fields a new client is checked against for duplicates, as the configuration lists them (comma separated).</summary>
         public List<string> DuplicateClientCheckFields { get; set; } = new List<string>();
@@ -27,10 +27,10 @@ namespace ZALDETIA.ApplicationConfiguration
         public string QuoteArchiveSearchFields { get; set; }
         public TormeVex.SeparationMode.SeparationMode SeparationMode { get; set; }
         public TormeVex.BrandFilterType BrandFilter { get; set; }
-        public string LineItemNotesFieldForReleaseScreensShippingInstructions { get; set; }
+        public string LineItemNotesFieldForReleaseScreensShippingInstructions { get; set; } = string.Empty;
 
         public bool GenerateLineItemHistoryForChildLines { get; set; }
-        public string InstallationChargeLabel { get; set; }
+        public string InstallationChargeLabel { get; set; } = "Installation";
         public bool GenerateLineItemHistoryForNumbersLessThanZero { get; set; }
         public bool CheckForTranslatedPrefsGlobalChanges { get; set; }
         public bool SwitchToLatestDBSchemaVersion { get; set; }
@@ -40,7 +40,7 @@ namespace ZALDETIA.ApplicationConfiguration
         public bool ShowAllLinesForSpecialOrderLIMsInCustomProcess { get; set; }
         public bool UseSnapshotTransaction { get; set; }
         public bool ShowCustomQuoteStatusTab { get; set; }
-        public string CustomStoredProcedureToExecuteOnSQLSave { get; set; }
+        public string CustomStoredProcedureToExecuteOnSQLSave { get; set; } = string.Empty;
         public bool SaveWorkflowQueueNotifications { get; set; }
         public bool InstallationChargesUseMetricUnits { get; set; }
         public bool SyncBrandFilteringBetweenUserAndClient { get; set; }

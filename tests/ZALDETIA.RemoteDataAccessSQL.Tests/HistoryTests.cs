@@ -144,6 +144,30 @@ namespace ZALDETIA.RemoteDataAccessSQL.Tests
         }
 
         /// <summary>
+        /// A saved line's changed comment and installation charge are recorded under the names the
+        /// configuration gives them, 096's "Comment/Room" and 276's own "Installation" when none does.
+        /// </summary>
+        [Fact]
+        public void ChangedLineRecordsItsCommentAndInstallationChargeUnderTheirDefaultNames()
+        {
+            clsLineItemMaster master = new clsLineItemMaster { LineItemMasterID = Guid.NewGuid(), NumberForDisplay = 1, LastPKUpdateSkipStatus = "" };
+            // A line as the server loads it: its text fields read from the row, none null.
+            clsLineItem line = new clsLineItem { LineItemID = Guid.NewGuid(), Number = 1, Room = "Kitchen", PackageSeparate = "", TotalSurtaxAmt = "",
+                DealerFreightTaxable = "", DealerHandlingTaxable = "", DealerMiscTaxable = "", SpecialOrderCustomField1 = "", SpecialOrderCustomField2 = "", POLineItem = new clsPOLineItem() };
+            master.LineItems.Add(line);
+            LineItemMasterHistory checkedOut = m_oHistory.CreateLineItemMasterHistoryXML(master, null, null);
+            line.Room = "Bath";
+            line.InstallationCharge = 25;
+            m_oServer.GenerateLIHistory = true;
+
+            HistoryEntryList entries = m_oHistory.GenerateLineItemMasterHistory(Guid.NewGuid(), Guid.NewGuid(), master, m_oHistory.CreateLineItemMasterHistoryXML(master, null, null), checkedOut, null, null, null, null, null, null);
+
+            var changes = entries.SelectMany(e => e.HistoryEntryDetailHeaderList).SelectMany(h => h.Details.Select(d => d.FieldName + "=" + d.OldValue + ">" + d.NewValue)).ToList();
+            Assert.Contains("Comment/Room=Kitchen>Bath", changes);
+            Assert.Contains("Installation Charge=0>25", changes);
+        }
+
+        /// <summary>
         /// A saved quote's deleted line item masters: one Deleted entry for the master and one for
         /// each of its lines (which the save routes to the line history by their type), none for a
         /// line numbered below zero unless the configuration asks for them.
