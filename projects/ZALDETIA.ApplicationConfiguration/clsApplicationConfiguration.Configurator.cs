@@ -4,7 +4,7 @@ namespace ZALDETIA.ApplicationConfiguration
     public partial class clsApplicationConfiguration
     {
         /// <summary>The text a new line's comment/room field starts with, and the field's length.</summary>
-        public string CommentDefaultValue { get; private set; } = string.Empty;
+        public string CommentDefaultValue { get; private set; } = "Not Assigned";
         public int CommentRoomFieldLength { get; private set; }
         /// <summary>The image drawn behind a unit's rendering.</summary>
         public string CustomRenderBackgroundImage { get; private set; } = string.Empty;

@@ -13,7 +13,8 @@ namespace ZALDETIA.ApplicationConfiguration
     /// override it. Every attribute of an element is a setting by its name; the sections
     /// TouchTimeConfiguration, ResourceSchedulingConfiguration and QuoteNotes (one element a note,
     /// named Note1 to Note6) are read by their own classes. A setting that no file gives keeps its
-    /// default: empty, false or 0. Only the members the built files call are here.
+    /// default: the one other parts give the same setting (096's comment texts and minimum PK version,
+    /// 276's "Installation"), else empty, false or 0. Only the members the built files call are here.
     /// </summary>
     public partial class clsApplicationConfiguration : LocalDataAccessConfiguration
     {
@@ -127,7 +128,7 @@ namespace ZALDETIA.ApplicationConfiguration
         public string TerminalServerDatabaseDirectory { get; private set; } = Environment.GetEnvironmentVariable("USERPROFILE");
         public bool UseSharedAppFolderForTerminalServices { get; private set; }
         public SharedDatabasesForTerminalServices SharedDatabasesForTerminalServices { get; private set; }
-        public int TerminalServicesSharedPKDatabaseMinimumPKVersion { get; private set; }
+        public int TerminalServicesSharedPKDatabaseMinimumPKVersion { get; private set; } = -1;
         /// <summary>The user's local database file, as configured (relative paths from the working folder).</summary>
         public string LocalUserDatabase { get; private set; }
         /// <summary>Whether the hash codes of the configurator's global changes and preferences are logged.</summary>

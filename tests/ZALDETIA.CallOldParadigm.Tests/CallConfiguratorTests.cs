@@ -150,6 +150,8 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 // The unit is described and priced by the brand's common.
                 Assert.Equal("Double Hung, White", line.LineItems[0].Description);
                 Assert.Equal(100f, line.LineItems[0].DealerPrice);
+                // The unit's comment/room starts as 096's default when no configuration names one.
+                Assert.Equal("Not Assigned", line.LineItems[0].PKNotes);
 
                 // A window set the brand lacks makes no line.
                 parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 8 };
@@ -446,7 +448,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
             CompilePK(Path.Combine(pkFolder, "wrap", "WRAP1.dll"), "namespace WeltaRia.Wrapping { public class WRAP1 : WeltaRia.AVSAWrapping { } }");
             CompilePK(Path.Combine(pkFolder, "common", "Common.dll"), "namespace WeltaRia.Common { public class Common : WeltaRia.AVSACommon { " +
                 "WeltaRia.Answer Color { get { return ((WeltaRia.AWindow)Windows[0]).QuestionGroups.FindQuestion(\"COLOR\").CurrentAnswer; } } " +
-                "public override void GenerateDescriptions() { ShortDescription = \"Double Hung, \" + Color.DisplayName; } " +
+                "public override void GenerateDescriptions() { ShortDescription = \"Double Hung, \" + Color.DisplayName; PKNotes = CommentRoomField; } " +
                 "public override void Pricing() { PricingModifiers.Clear(); PricingModifiers.Add(new TormeVex.NameValue.clsNameValueVisible(\"Base\", (100 + Color.FloatValue).ToString(), true)); } } }");
 
             return new CallConfigurator(newest, null, localData, null, Guid.Empty, null, null);
