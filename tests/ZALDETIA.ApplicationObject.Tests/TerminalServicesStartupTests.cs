@@ -88,8 +88,13 @@ namespace ZALDETIA.ApplicationObject.Tests
         /// <summary>A first login with the autoloader's list of these files (the root database's own entry is not rewritten), the profile's database current; shared: Reporting and Catalog from PK version 20.</summary>
         private clsApplicationObject Login(DateTime autoloaderRan, params string[] listed)
         {
+            return LoginWith("SharedDatabasesForTerminalServices=\"Reporting, Catalog\" TerminalServicesSharedPKDatabaseMinimumPKVersion=\"20\"", autoloaderRan, listed);
+        }
+
+        private clsApplicationObject LoginWith(string settings, DateTime autoloaderRan, params string[] listed)
+        {
             TormeVex.TerminalServer.TerminalServer.ForceTerminalSessionForTesting = true;
-            clsApplicationObject appObject = MakeAppObject("SharedDatabasesForTerminalServices=\"Reporting, Catalog\" TerminalServicesSharedPKDatabaseMinimumPKVersion=\"20\"");
+            clsApplicationObject appObject = MakeAppObject(settings);
 
             string rootDatabase = Path.Combine(m_sApp, "Braberen.sdf");
             Execute(rootDatabase,
@@ -145,6 +150,15 @@ namespace ZALDETIA.ApplicationObject.Tests
             Assert.True(Run(appObject));
             Assert.False(ProfileHas(@"\Reporting.mdb"));
             Assert.True(ProfileHas(@"\Reporting.db3"));
+        }
+
+        /// <summary>With shared catalogs and no minimum PK version set, every catalog is shared, the unversioned PK's (pk-1) too, as 096 and 058 default the minimum.</summary>
+        [Fact]
+        public void WithoutAMinimumVersionTheUnversionedPKsCatalogIsShared()
+        {
+            LoginWith("SharedDatabasesForTerminalServices=\"Catalog\"", new DateTime(2026, 12, 1, 10, 0, 0), @"\Configurators\PP\PP1\PK-1\ParadigmPlus.mdb");
+
+            Assert.False(ProfileHas(@"\Configurators\PP\PP1\PK-1\ParadigmPlus.mdb"));
         }
 
         [Fact]
