@@ -6,7 +6,7 @@ namespace WeltaRia
         public void ClearAnswer()
         {
             CurrentAnswer = null;
-            Value = 0;
+            Value = -1;
         }
     }
 }

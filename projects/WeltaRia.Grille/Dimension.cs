@@ -13,7 +13,7 @@ namespace WeltaRia
     {
 
 
-        public float Value { get; set; }
+        public float Value { get; set; } = -1;
 
         public Guid DimensionID { get; set; }
 

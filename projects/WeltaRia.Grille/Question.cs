@@ -38,7 +38,7 @@ namespace WeltaRia
             get { return CurrentAnswer == null ? null : CurrentAnswer.BackendName; }
         }
 
-        public float CurrentFloatValue { get; set; }
+        public float CurrentFloatValue { get; set; } = -1;
         public string CurrentStringValue { get; set; } = "";
 
         /// <summary>The answers shown to the user, in order.</summary>

@@ -32,6 +32,9 @@ namespace WeltaRia.BusinessLogic.Tests
             // The common screen's mixed value, and a type the Q&A does not show.
             Dimension mixed = new Dimension { QuestionType = QuestionTypes.Float, Value = -666.666f };
             Assert.Equal("Mixed", BusinessLogicQandA.GetDimensionAnswerString(mixed, "Mixed", true, ref invalid, Shown(ManufacturerMeasurementTypes.Metric)));
+            // A number question or dimension loaded with no number shows blank.
+            Assert.Equal("", BusinessLogicQandA.GetQuestionAnswerString(new Question { QuestionType = QuestionTypes.Float }, "Mixed", false, ref invalid, Shown(ManufacturerMeasurementTypes.Metric)));
+            Assert.Equal("", BusinessLogicQandA.GetDimensionAnswerString(new Dimension { QuestionType = QuestionTypes.Float }, "Mixed", false, ref invalid, Shown(ManufacturerMeasurementTypes.Metric)));
             Assert.Equal("", BusinessLogicQandA.GetQuestionAnswerString(new Question { QuestionType = QuestionTypes.Wall }, "Mixed", true, ref invalid, Shown(ManufacturerMeasurementTypes.Metric)));
             Assert.True(invalid);
         }

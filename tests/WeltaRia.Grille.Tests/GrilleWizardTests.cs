@@ -135,7 +135,7 @@ namespace WeltaRia.Grille.Tests
 
             Type(props, "Bars High", "2' 6");
             Assert.Equal(30f, window.glass[1].Questions[0].CurrentFloatValue);
-            Assert.Equal(0f, window.glass[0].Questions[0].CurrentFloatValue);
+            Assert.Equal(-1f, window.glass[0].Questions[0].CurrentFloatValue);
             Assert.Equal(1, standard.Layouts);
             int before = changes;
             Type(props, "Bars High", "30");

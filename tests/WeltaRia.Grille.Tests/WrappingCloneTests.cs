@@ -21,7 +21,7 @@ namespace WeltaRia.Grille.Tests
             copy.Windows.Add(new Unit());
             copy.WindowSets.Add(new AWindowset());
 
-            Assert.Equal(0f, cached.QuestionGroups["Casing-Jambs-Trim"].Questions["Jamb Depth"].CurrentFloatValue);
+            Assert.Equal(-1f, cached.QuestionGroups["Casing-Jambs-Trim"].Questions["Jamb Depth"].CurrentFloatValue);
             Assert.Empty(cached.Windows);
             Assert.Empty(cached.WindowSets);
         }
