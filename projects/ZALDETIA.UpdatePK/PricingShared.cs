@@ -17,14 +17,15 @@ namespace WeltaRia
             line.MarginPreferencesSet = true;
         }
 
-        /// <summary>The line's items are taxed for the customer when the quote has a tax rate.</summary>
+        /// <summary>The line's items are taxed for the customer when the quote has a tax rate; an item whose taxable flag its user locked keeps it.</summary>
         public static void SetDefaultTaxes(clsApplicationObject appObject, clsQuotation quote, Guid lineItemMasterID)
         {
             clsLineItemMaster line = quote.GetLineItemMaster(lineItemMasterID);
             if (line == null)
                 return;
             foreach (clsLineItem item in line.GetAllLineItems())
-                item.CustomerIsTaxable = quote.TaxRatePercent > 0;
+                if (!item.CustomerTaxableLocked)
+                    item.CustomerIsTaxable = quote.TaxRatePercent > 0;
         }
     }
 }

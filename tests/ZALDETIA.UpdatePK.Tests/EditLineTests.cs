@@ -25,6 +25,16 @@ namespace ZALDETIA.UpdatePK.Tests
             }
         }
 
+        // The same, and the line it edited changed.
+        private class ChangesLinesItself : ProgrammingPoints
+        {
+            public override void InsteadOfLineItemEdit(InsteadOfLineItemEditParameter parameter)
+            {
+                parameter.InterceptedLineItemEdit = true;
+                parameter.LineItemChanged = true;
+            }
+        }
+
         [Fact]
         public void WithProductGroupDates_AnEditAsksToUpdateThePKOfAUseableLine()
         {
@@ -76,6 +86,46 @@ namespace ZALDETIA.UpdatePK.Tests
                     command.ExecuteNonQuery();
                 }
                 Assert.Equal(0, questions(line => { line.ProductKnowledgeVer = 4; line.BrandID = 7; }));
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+            }
+        }
+
+        [Fact]
+        public void AnEditedLineKeepsTheTaxableFlagItsUserLocked()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "updatepk" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            try
+            {
+                File.WriteAllText(Path.Combine(folder, clsApplicationConfiguration.IPConfigFileName), "<config><settings /></config>");
+                clsDataAccess localData = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
+                Guid configuratorID = Guid.NewGuid();
+                using (DbConnection connection = localData.GetDBConnection())
+                using (DbCommand command = connection.CreateCommand())
+                {
+                    command.CommandText = "CREATE TABLE IF NOT EXISTS Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
+                        "CREATE TABLE IF NOT EXISTS Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
+                        $"INSERT INTO Configurators VALUES ('{configuratorID}', {(int)ConfiguratorTypes.WindowAndDoor}, 'PK', '', '');" +
+                        $"INSERT INTO Versions VALUES ('{Guid.NewGuid()}', '{configuratorID}', 5, 0, '');";
+                    command.ExecuteNonQuery();
+                }
+                clsApplicationObject appObject = new clsApplicationObject { User = new clsUser(), AppConfig = new clsApplicationConfiguration(folder), LocalDataAccess = localData };
+                // The quote has no tax rate: a line item is not taxed by default, but the one whose user locked it taxed stays taxed.
+                clsQuotation quote = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.Work };
+                clsLineItemMaster line = new clsLineItemMaster(1) { Quantity = 1, ConfiguratorID = configuratorID, ProductKnowledgeVer = 5 };
+                line.LineItems.Add(new clsLineItem { Quantity = 1, ConfiguratorType = ConfiguratorTypes.WindowAndDoor, CustomerIsTaxable = true, CustomerTaxableLocked = true });
+                line.LineItems.Add(new clsLineItem { Quantity = 1, ConfiguratorType = ConfiguratorTypes.WindowAndDoor, CustomerIsTaxable = true });
+                quote.LineItemMasters.Add(line);
+
+                MessageBoxCloser.Answer(() => new EditItemShared(appObject, new ChangesLinesItself(), null)
+                    .EditItem(quote, line, null, DateTime.Now, false, -1, false, false, false, false, out EditItemSharedResults results), box => DialogResult.Cancel);
+
+                Assert.True(line.LineItems[0].CustomerIsTaxable);
+                Assert.False(line.LineItems[1].CustomerIsTaxable);
             }
             finally
             {
