@@ -62,14 +62,14 @@ namespace TrackPointMaintenance
             return branchErrors.Rows.Count == 0;
         }
 
-        /// <summary>Raises AddItemLocations with the IDs of the branches whose cells are selected.</summary>
+        /// <summary>Raises AddItemLocations with the IDs of the active branches whose cells are selected (291's item locations offer only active branches).</summary>
         private void OnAddItemLocations()
         {
             List<int> branchIDs = new List<int>();
             foreach (DataGridViewCell cell in dgvBranches.SelectedCells)
             {
                 DataRowView view = dgvBranches.Rows[cell.RowIndex].DataBoundItem as DataRowView;
-                if (view != null && view["BranchID"] != DBNull.Value && !branchIDs.Contains(Convert.ToInt32(view["BranchID"])))
+                if (view != null && view["BranchID"] != DBNull.Value && view["IsActive"] != DBNull.Value && Convert.ToBoolean(view["IsActive"]) && !branchIDs.Contains(Convert.ToInt32(view["BranchID"])))
                     branchIDs.Add(Convert.ToInt32(view["BranchID"]));
             }
             if (AddItemLocations != null)

@@ -93,7 +93,7 @@ namespace TrackPointMaintenance
             }
         }
 
-        /// <summary>Gives each selected item master an item location at each branch it has none at.</summary>
+        /// <summary>Gives each selected item master that is not deleted (291's tabs hide deleted ones) an item location at each branch it has none at.</summary>
         public void AddNewItemLocationsToSelectedItemMasters(List<int> BranchIDs)
         {
             DataTable itemLocations = m_dsTrackPoint.Tables["ItemLocations"];
@@ -101,7 +101,7 @@ namespace TrackPointMaintenance
             foreach (DataGridViewCell cell in dgvItemMasters.SelectedCells)
             {
                 DataRowView view = dgvItemMasters.Rows[cell.RowIndex].DataBoundItem as DataRowView;
-                if (view != null && !itemMasters.Contains(view.Row))
+                if (view != null && !itemMasters.Contains(view.Row) && (view.Row["IsDeleted"] == DBNull.Value || !Convert.ToBoolean(view.Row["IsDeleted"])))
                     itemMasters.Add(view.Row);
             }
             foreach (DataRow itemMaster in itemMasters)

@@ -196,20 +196,30 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
-        public void TheBranchesTabsAddItemLocationsGivesTheSelectedItemMasterALocationOnlyWhereItHasNone()
+        public void TheBranchesTabsAddItemLocationsGivesTheSelectedItemMastersALocationOnlyWhereTheyHaveNoneLeavingDeletedItemsAndInactiveBranches()
         {
             DataSet ds = TrackPointData();
+            ds.Tables["ItemMasters"].Columns.Add("IsDeleted", typeof(bool));
+            ds.Tables["ItemMasters"].Rows[1]["IsDeleted"] = true;
+            ds.Tables["Branches"].Rows.Add(30, 0, "Closed", false);
             using (Form form = new Form())
-            using (ItemMastersControl items = new ItemMastersControl { Dock = DockStyle.Fill })
+            using (ItemMastersControl items = new ItemMastersControl { Dock = DockStyle.Left })
+            using (BranchesControl branches = new BranchesControl { Dock = DockStyle.Right })
             {
                 form.Controls.Add(items);
+                form.Controls.Add(branches);
                 items.Initialize(ds, null, null);
+                branches.Initialize(ds, null);
+                // As FormMaintenanceMain's branchesControl1_AddItemLocations hands the branches on.
+                branches.AddItemLocations += (sender, e) => items.AddNewItemLocationsToSelectedItemMasters(e.BranchIDs);
                 form.Show();
                 DataGridView grid = items.Controls.OfType<DataGridView>().Single();
                 grid.ClearSelection();
                 grid.Rows[0].Cells[1].Selected = true;
+                grid.Rows[1].Cells[1].Selected = true;
+                branches.Controls.OfType<DataGridView>().Single().SelectAll();
 
-                items.AddNewItemLocationsToSelectedItemMasters(new List<int> { 10, 20 });
+                branches.Controls.OfType<ToolStrip>().Single().Items.Cast<ToolStripItem>().Single(b => b.Text == "Add Item Locations").PerformClick();
 
                 Assert.Equal(new[] { "1/10", "1/20" }, ds.Tables["ItemLocations"].Rows.Cast<DataRow>().Select(r => r["ItemMasterID"] + "/" + r["BranchID"]));
                 Assert.Equal(DataRowState.Added, ds.Tables["ItemLocations"].Rows[1].RowState);
