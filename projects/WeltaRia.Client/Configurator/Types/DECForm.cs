@@ -12,7 +12,7 @@ namespace ZALDETIA.DEC
 {
     /// <summary>
     /// The configurator's classic editing dialog (DEC): one row a visible question of each window of
-    /// the group, whose answer is chosen from the question's answers (the window tracks the change as
+    /// the group, whose answer is chosen from the question's visible answers (the window tracks the change as
     /// the user's); OK, Accept New and Cancel end it with the result 172 reads. A read-only dialog
     /// offers no choice.
     /// </summary>
@@ -38,7 +38,7 @@ namespace ZALDETIA.DEC
                 foreach (var question in window.QuestionGroups.SelectMany(g => g.Questions).Where(q => q.Visible))
                 {
                     var answers = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Width = 260, Enabled = !readOnly, DisplayMember = "BackendName" };
-                    answers.Items.AddRange(question.Answers.Cast<object>().ToArray());
+                    answers.Items.AddRange(question.GetVisibleAnswers().Cast<object>().ToArray());
                     answers.SelectedItem = question.CurrentAnswer;
                     var owner = window;
                     var asked = question;
