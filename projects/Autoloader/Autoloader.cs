@@ -237,6 +237,7 @@ namespace ZALDETIA.Autoloader
                 {
                     if (threadHelper.oThreadedUI.Canceled)
                         return false;
+                    m_oDownloadInfo.StartTimer();
                     byte[] data = null;
                     int fileZipType = (int)zipType;
                     bool fileInCache = false;

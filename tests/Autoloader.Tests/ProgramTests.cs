@@ -386,6 +386,30 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         [Fact]
+        public void Run_WithAFileOfThreeChunks_ShowsTheRateOfEachChunk_NotOfTheFileSoFar()
+        {
+            // Each chunk is timed from its own start, as 005's downloads time theirs: the window held up for 2.5 s at the
+            // first chunk's rate is no chunk's time, so three 90 KB chunks, each under a second, average 78.75 KB/sec.
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            System.Threading.Thread holder = new System.Threading.Thread(() =>
+            {
+                for (int i = 0; i < 30000 && Status() == null; i++)
+                    System.Threading.Thread.Sleep(1);
+                bool held = false;
+                StatusControl<System.Windows.Forms.Label>("lblTransferRate").TextChanged += (sender, e) =>
+                {
+                    if (!held)
+                        System.Threading.Thread.Sleep(2500);
+                    held = true;
+                };
+            });
+            holder.Start();
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", new string('x', 3 * 92160), true, 1, new[] { "BC", "1" }));
+            holder.Join();
+            Assert.Equal("( 78.75 KB/sec )", StatusControl<System.Windows.Forms.Label>("lblTransferRate").Text);
+        }
+
+        [Fact]
         public void Run_WithAFileAndANewPK_EndsThePKsDownloadWithNoTimeLeft()
         {
             // The time left and percent shown for the PK count its own file, not the file's chunk downloaded before it: none left,
