@@ -32,7 +32,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 DataTable branches = m_oDataAccess.GetBranches();
                 if (m_oConfig.BranchFiltering)
                 {
-                    DataTable shipping = branches.Copy();
+                    // The user's parent branches, as the trailers' and the purchase order search's branch lists: the shipment's
+                    // branch is the parent branch its work orders' locations are checked against.
+                    DataTable shipping = m_oDataAccess.GetUserParentBranches(m_oUser.UserID).Tables[0];
                     DataRow none = shipping.NewRow();
                     none["Name"] = string.Empty;
                     none["BranchID"] = 0;

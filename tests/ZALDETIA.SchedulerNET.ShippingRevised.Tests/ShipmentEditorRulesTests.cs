@@ -102,6 +102,34 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
             {
                 return 0;
             }
+
+            /// <summary>The user whose parent branches are North (3) and South (5); every other user has none.</summary>
+            public readonly Guid BranchUser = Guid.NewGuid();
+
+            /// <summary>The locations of every branch.</summary>
+            public override DataTable GetBranches()
+            {
+                DataTable locations = new DataTable();
+                locations.Columns.Add("Name");
+                locations.Columns.Add("BranchID", typeof(int));
+                locations.Rows.Add("North dock", 31);
+                locations.Rows.Add("West dock", 71);
+                return locations;
+            }
+
+            public override DataSet GetUserParentBranches(Guid UserID)
+            {
+                DataSet branches = new DataSet();
+                branches.Tables.Add(new DataTable());
+                branches.Tables[0].Columns.Add("Name");
+                branches.Tables[0].Columns.Add("BranchID", typeof(int));
+                if (UserID == BranchUser)
+                {
+                    branches.Tables[0].Rows.Add("North", 3);
+                    branches.Tables[0].Rows.Add("South", 5);
+                }
+                return branches;
+            }
         }
 
         /// <summary>A scheduler configuration read from an encrypted file with no settings of its own.</summary>
@@ -302,5 +330,38 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised.Tests
             Assert.Empty(said);
             Assert.Equal(new[] { "save Route 9 trailer 0" }, data.Loads);
         }
-    }
+
+        private static int[] BranchIDs(Control screen)
+        {
+            return ((DataTable)((ComboBox)screen.Controls.Find("cbxBranches", true)[0]).DataSource).Rows.Cast<DataRow>().Select(r => Convert.ToInt32(r["BranchID"])).ToArray();
+        }
+
+        /// <summary>With branch filtering, a shipment's shipping branch is one of the user's parent branches (which its work orders' branches are checked against), after a blank one.</summary>
+        [Fact]
+        public void AShipmentsShippingBranchIsOneOfTheUsersParentBranches()
+        {
+            EditorData data = new EditorData();
+            clsApplicationObject application = new clsApplicationObject { User = new clsUser { UserName = "planner", UserID = data.BranchUser } };
+            using (FormAddEditShipment form = new FormAddEditShipment(application, data, Configuration("BranchFiltering=\"true\""), new Shipment(), false))
+            {
+                form.Show();
+                Assert.Equal(new[] { 0, 3, 5 }, BranchIDs(form));
+            }
+        }
+
+        /// <summary>The weekly shipment's shipping branch too is one of the user's parent branches.</summary>
+        [Fact]
+        public void AWeeklyShipmentsShippingBranchIsOneOfTheUsersParentBranches()
+        {
+            EditorData data = new EditorData();
+            using (Form form = new Form())
+            {
+                WeeklyShipmentDetails details = new WeeklyShipmentDetails();
+                form.Controls.Add(details);
+                form.Show();
+                details.Initialize(data, Configuration("BranchFiltering=\"true\""), new WeeklyShipment(), new clsUser { UserName = "planner", UserID = data.BranchUser });
+                Assert.Equal(new[] { 0, 3, 5 }, BranchIDs(details));
+            }
+        }
+}
 }
