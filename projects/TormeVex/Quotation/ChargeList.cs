@@ -10,6 +10,8 @@ namespace TormeVex.Quotation
         {
             ChargeList copy = new ChargeList();
             copy.AddRange(this);
+            copy.WidthOverride = WidthOverride;
+            copy.HeightOverride = HeightOverride;
             return copy;
         }
 
