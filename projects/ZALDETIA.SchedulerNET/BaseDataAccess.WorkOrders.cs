@@ -79,16 +79,16 @@ namespace ZALDETIA.SchedulerNET
 
         /// <summary>
         /// Splits the work order into pieces of the quantities given (the first stays with the order):
-        /// the order keeps the first quantity, and the new work order, the order's copy with the
-        /// second, is returned.
+        /// the order keeps the first as its own quantity (WorkOrderQty; Quantity stays its line item's),
+        /// and the new work order, the order's copy with the second, is returned.
         /// </summary>
         public virtual WorkOrder SplitWorkOrders(ref WorkOrder Order, ArrayList Quantities)
         {
             object id = Scalar("SplitWorkOrders", "@WorkOrderID", Order.WorkOrderID, "@LineItemID", Order.LineItemID,
                 "@Quantities", string.Join(",", Quantities.ToArray()));
             WorkOrder newOrder = Order.CloneMe();
-            Order.Quantity = Convert.ToDouble(Quantities[0]);
-            newOrder.Quantity = Convert.ToDouble(Quantities[1]);
+            Order.WorkOrderQty = Convert.ToDouble(Quantities[0]);
+            newOrder.WorkOrderQty = Convert.ToDouble(Quantities[1]);
             newOrder.WorkOrderID = Convert.ToInt32(id);
             return newOrder;
         }

@@ -66,6 +66,16 @@ namespace ZALDETIA.SchedulerNET.Tests
 
         public override WorkOrderInfoList GetWorkOrderIDs(Guid LineItemID) { return StoredSplits[LineItemID]; }
 
+        protected override object Scalar(string procedure, params object[] parameters)
+        {
+            if (procedure == "GetBOMForLineItem")
+                return "";
+            if (procedure != "SplitWorkOrders")
+                return base.Scalar(procedure, parameters);
+            Writes.Add("split into " + parameters[5]);
+            return 9;
+        }
+
         public override WorkOrderList GetSplitWorkOrdersForTracking(Guid LineItemID) { return new WorkOrderList(StoredSplits[LineItemID]); }
 
         public override string GetReleasedProductionRunForLineItem(Guid LineItemID)

@@ -43,6 +43,23 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void AWorkOrderAlreadyHoldingPartOfItsLineSplitsItsOwnUnitsInTheDialog()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            WorkOrderManager manager = new WorkOrderManager(data, data.SchedulerConfiguration);
+            WorkOrder order = Order("1004", 10);
+            order.ConfiguratorType = ConfiguratorTypes.ModelDefined;
+            order.WorkOrderQty = 4;
+            WorkOrderList split = null;
+
+            MessageBoxCloser.Answer(() => split = manager.SplitWorkOrders(new WorkOrderList { order }), box => DialogResult.OK);
+
+            Assert.Equal(new[] { "split into 3,1" }, data.Writes);
+            Assert.Equal(new[] { 3.0, 1.0 }, split.Select(o => o.WorkOrderQty));
+            Assert.Equal(new[] { 10.0, 10.0 }, split.Select(o => o.Quantity));
+        }
+
+        [Fact]
         public void APlanShipDateNotifiesTheChangedOrdersAndMovesAReleasedOrderOffItsRunOrChangesNothingWhenCancelled()
         {
             RecordingDataAccess data = RecordingDataAccess.Configured("SendShipDateCommunication=\"true\"");

@@ -8,7 +8,7 @@ namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
     /// The split dialog of the work order manager, which no part holds: how many of the work order's
-    /// units go to a new work order; the rest stay with the order.
+    /// own units (WorkOrderQty; Quantity is its line item's) go to a new work order; the rest stay with the order.
     /// </summary>
     public class FormSplitWorkOrders : Form
     {
@@ -17,16 +17,16 @@ namespace ZALDETIA.SchedulerNET
 
         public FormSplitWorkOrders(WorkOrder Order)
         {
-            m_dQuantity = Order.Quantity;
+            m_dQuantity = Order.WorkOrderQty;
             Text = "Split Work Order #" + Order.WorkOrderNumber;
             FormBorderStyle = FormBorderStyle.FixedDialog;
             StartPosition = FormStartPosition.CenterParent;
             MinimizeBox = MaximizeBox = ShowInTaskbar = false;
             ClientSize = new Size(292, 80);
-            numSplit.Maximum = Math.Max(1, (decimal)Order.Quantity - 1);
-            Button btnOK = new Button { Name = "btnOK", Text = "OK", DialogResult = DialogResult.OK, Location = new Point(124, 45), Enabled = Order.Quantity > 1 };
+            numSplit.Maximum = Math.Max(1, (decimal)m_dQuantity - 1);
+            Button btnOK = new Button { Name = "btnOK", Text = "OK", DialogResult = DialogResult.OK, Location = new Point(124, 45), Enabled = m_dQuantity > 1 };
             Button btnCancel = new Button { Name = "btnCancel", Text = "Cancel", DialogResult = DialogResult.Cancel, Location = new Point(205, 45) };
-            Controls.AddRange(new Control[] { new Label { Text = "Units to the new work order (of " + Order.Quantity + "):", Location = new Point(12, 15), AutoSize = true },
+            Controls.AddRange(new Control[] { new Label { Text = "Units to the new work order (of " + m_dQuantity + "):", Location = new Point(12, 15), AutoSize = true },
                 numSplit, btnOK, btnCancel });
             AcceptButton = btnOK;
             CancelButton = btnCancel;
