@@ -210,21 +210,21 @@ namespace ZALDETIA.SchedulerNET
             return Query("GetNewInventoryCountParts", "@ItemMasterIDs", string.Join(",", ItemMasterIDs), "@BranchID", BranchID);
         }
 
-        /// <summary>Saves the count's header row, then its parts and their tags.</summary>
+        /// <summary>Saves the count's header row, then its parts and their tags (none when null), each with its own columns as parameters
+        /// (its name, dates, flags; a part's location, unit and count, a tag's number and count) and the count's ID.</summary>
         public virtual void SaveInventoryCount(DataRow InventoryCount, DataTable Parts, DataTable PartsTags)
         {
-            Execute("SaveInventoryCount", "@InventoryCountID", InventoryCount["InventoryCountID"], "@Closed", InventoryCount["Closed"],
-                "@StartDate", InventoryCount["StartDate"], "@EndDate", InventoryCount["EndDate"]);
-            foreach (DataRow part in Parts.Rows)
-            {
-                if (part.RowState != DataRowState.Deleted)
-                    Execute("SaveInventoryCountPart", "@InventoryCountID", InventoryCount["InventoryCountID"], "@ItemMasterID", part["ItemMasterID"], "@CountedQuantity", part["CountedQuantity"]);
-            }
-            foreach (DataRow tag in PartsTags.Rows)
-            {
-                if (tag.RowState != DataRowState.Deleted)
-                    Execute("SaveInventoryCountPartTag", "@InventoryCountID", InventoryCount["InventoryCountID"], "@ItemMasterID", tag["ItemMasterID"], "@TagNumber", tag["TagNumber"], "@Quantity", tag["Quantity"]);
-            }
+            Execute("SaveInventoryCount", RowParameters(InventoryCount));
+            foreach (DataRow part in Parts == null ? new DataRow[0] : Parts.Select())
+                Execute("SaveInventoryCountPart", CountLineParameters(InventoryCount, part));
+            foreach (DataRow tag in PartsTags == null ? new DataRow[0] : PartsTags.Select())
+                Execute("SaveInventoryCountPartTag", CountLineParameters(InventoryCount, tag));
+        }
+
+        private static object[] CountLineParameters(DataRow InventoryCount, DataRow Line)
+        {
+            return new object[] { "@InventoryCountID", InventoryCount["InventoryCountID"] }.Concat(Line.Table.Columns.Cast<DataColumn>()
+                .Where(c => c.ColumnName != "InventoryCountID").SelectMany(c => new[] { "@" + c.ColumnName, Line[c] })).ToArray();
         }
         #endregion
 

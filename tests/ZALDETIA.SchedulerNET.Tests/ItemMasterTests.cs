@@ -83,9 +83,14 @@ namespace ZALDETIA.SchedulerNET.Tests
                     });
             }
 
-            DataRow saved = data.SavedCountParts.Rows[0];
-            Assert.Equal(24m, Convert.ToDecimal(saved["PartCount"]));
-            Assert.Equal(0m, Convert.ToDecimal(saved["ActualTolerance"]));
+            Assert.Equal(new[] { "SaveInventoryCount", "SaveInventoryCountPart", "SaveInventoryCountPartTag", "SaveInventoryCountPartTag" }, data.CountSaves.Select(c => c.Item1));
+            Assert.Equal("Running", data.CountSaves[0].Item2["@Name"]);
+            Dictionary<string, object> saved = data.CountSaves[1].Item2;
+            Assert.Equal(1, saved["@InventoryCountID"]);
+            Assert.Equal(2, saved["@BranchID"]);
+            Assert.Equal(24m, Convert.ToDecimal(saved["@PartCount"]));
+            Assert.Equal(0m, Convert.ToDecimal(saved["@ActualTolerance"]));
+            Assert.Equal("T2", data.CountSaves[3].Item2["@TagNumber"]);
         }
 
         private static InventoryTransaction Transaction(InventoryTransactionDocType Type, string Reason, double OnHand, double Available)

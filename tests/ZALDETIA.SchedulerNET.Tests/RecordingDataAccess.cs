@@ -184,7 +184,7 @@ namespace ZALDETIA.SchedulerNET.Tests
 
         public override void AddInvoiceToSummary(TormeVex.Invoicing.Invoice Invoice) { Writes.Add("summary " + Invoice.InvoiceNumber); }
 
-        public DataTable CountParts, CountTags, Units, SavedCountParts;
+        public DataTable CountParts, CountTags, Units;
 
         public override DataTable GetInventoryCountParts(int InventoryCountID, bool OnlyCounted) { return CountParts; }
 
@@ -203,7 +203,19 @@ namespace ZALDETIA.SchedulerNET.Tests
             return branches;
         }
 
-        public override void SaveInventoryCount(DataRow InventoryCount, DataTable Parts, DataTable PartsTags) { SavedCountParts = Parts; }
+        /// <summary>The inventory count saves (SaveInventoryCount, ...Part, ...PartTag), each procedure with its parameters by name.</summary>
+        public List<Tuple<string, Dictionary<string, object>>> CountSaves = new List<Tuple<string, Dictionary<string, object>>>();
+
+        protected override int Execute(string procedure, params object[] parameters)
+        {
+            if (!procedure.StartsWith("SaveInventoryCount"))
+                return base.Execute(procedure, parameters);
+            Dictionary<string, object> values = new Dictionary<string, object>();
+            for (int i = 0; i + 1 < parameters.Length; i += 2)
+                values[(string)parameters[i]] = parameters[i + 1];
+            CountSaves.Add(Tuple.Create(procedure, values));
+            return 1;
+        }
 
         public List<ZALDETIA.InventoryManager.ITransaction> Journal = new List<ZALDETIA.InventoryManager.ITransaction>();
 
