@@ -59,4 +59,46 @@ Public Class LimitationTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AnArchedDoubleHungsUpperGlassWithAShortSideUnderTwoInchesIsLimited()
+        Using database As New LocalDatabase()
+            Dim limits As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "225", "CalcLimitations", 0)
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            Dim windowset As New Windowset With {.Name = "Double Hung", .DisplayName = "Double Hung"}
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            asUnit.SeriesName = "Classic Series"
+            asUnit.SubUnitName = "Unit"
+            asUnit.Shape = WindowTypes.HalfRound
+            asUnit.Width = 36
+            asUnit.Height = 60
+            asUnit.PropertyBag = New Hashtable
+            asUnit.Dimensions = New DimensionList
+            asUnit.DataAccess = database.Open()
+            Dim tree As New DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Double Hung", 0)
+            asUnit.LibraryObject = New VSALibrary With {.PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            Dim upper As New Window
+            DirectCast(upper, AWindow).SubUnitName = "Upper Glass"
+            DirectCast(upper, AWindow).ParentWindow = unit
+            asUnit.SubUnits.Add(upper)
+            ' The upper pane's outline: its left side a vertical line 1.5" long, below the pane's top.
+            Dim pane As New Glass With {.Width = 34, .Height = 20}
+            pane.GlassSegments.Add(New LineSegment(0, 0, 34, 0))
+            pane.GlassSegments.Add(New LineSegment(34, 0, 34, 1.5F))
+            pane.GlassSegments.Add(New LineSegment(0, 1.5F, 0, 0))
+            pane.GlassSegments.Add(New LineSegment(0, 1.5F, 34, 1.5F))
+            DirectCast(upper, AWindow).glass.Add(pane)
+            Dim common As New VSACommon With {.WrappingQuestionGroups = New QuestionGroupList, .LibraryObject = asUnit.LibraryObject}
+            common.Windows.Add(unit)
+
+            limits.GetType().GetMethod("CalculateLimitations_RadiusGeo", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(limits, New Object() {common, ""})
+
+            Assert.Contains(common.LimitationErrors, Function(l) l.Message.Contains("minimum 2"" Short Side"))
+        End Using
+    End Sub
+
 End Class
