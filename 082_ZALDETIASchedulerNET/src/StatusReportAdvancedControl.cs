@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
+using System.Linq;
 using System.ComponentModel;
 using System.Drawing;
 
@@ -171,10 +172,10 @@ namespace ZALDETIA.SchedulerNET
             switch (this.m_eSearchType)
             {
                 case SearchType.SalesOrder:
-                    statusNames = Enum.GetNames(typeof(QuoteStatus));
+                    statusNames = Enum.GetValues(typeof(QuoteStatus)).Cast<QuoteStatus>().Distinct().Select(s => s.ToString()).ToArray();
                     break;
                 case SearchType.WorkOrder:
-                    statusNames = Enum.GetNames(typeof(ScheduledStatus));
+                    statusNames = Enum.GetValues(typeof(ScheduledStatus)).Cast<ScheduledStatus>().Distinct().Select(s => s.ToString()).ToArray();
                     break;
             }
 

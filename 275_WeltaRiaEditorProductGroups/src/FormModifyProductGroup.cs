@@ -33,7 +33,7 @@ namespace WeltaRiaEditor.ProductGroups {
     public FormModifyProductGroup(clsProductGroup oPG, List<ListViewItem> ClientList, EditorAppObject appObject, string ClientNamePlural) {
       InitializeComponent();
 
-      foreach (ProductGroupTypes pgt in Enum.GetValues(typeof(ProductGroupTypes)))
+      foreach (ProductGroupTypes pgt in Enum.GetValues(typeof(ProductGroupTypes)).Cast<ProductGroupTypes>().Distinct())
       {
           this.cmbType.Items.Add(pgt);
       }

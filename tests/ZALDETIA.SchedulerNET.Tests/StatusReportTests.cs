@@ -23,6 +23,20 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
         }
 
+        [Fact]
+        public void TheAdvancedStatusReportListsEachStatusOnce()
+        {
+            using (StatusReportAdvancedControl control = new StatusReportAdvancedControl())
+            {
+                ComboBox type = (ComboBox)control.Controls.Find("comboBoxType", true).Single();
+                ListBox statuses = (ListBox)control.Controls.Find("listStatus", true).Single();
+                type.SelectedIndex = (int)SearchType.WorkOrder;
+                Assert.Equal(Enum.GetValues(typeof(ScheduledStatus)).Cast<ScheduledStatus>().Distinct().Count(), statuses.Items.Count);
+                type.SelectedIndex = (int)SearchType.SalesOrder;
+                Assert.Equal(Enum.GetValues(typeof(TormeVex.Quotation.QuoteStatus)).Cast<TormeVex.Quotation.QuoteStatus>().Distinct().Count(), statuses.Items.Count);
+            }
+        }
+
         /// <summary>The server's procedures take a range of times, as 013's drop ETA hands GetDropETAPerWOG a day from 00:00:00 to 23:59:59.</summary>
         private class OrdersByCreation : RecordingDataAccess
         {
