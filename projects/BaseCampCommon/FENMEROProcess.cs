@@ -56,7 +56,7 @@ namespace BaseCampCommon
         /// A double quote inside, and the backslashes before one or before the closing quote, are
         /// escaped (both Windows and Mono read them back so), else the value ended there or ran on.
         /// </summary>
-        private static string Quote(string Value)
+        public static string Quote(string Value)
         {
             return "\"" + System.Text.RegularExpressions.Regex.Replace(Value, "(\\\\*)(\"|$)", m => m.Groups[1].Value + m.Groups[1].Value + (m.Groups[2].Length > 0 ? "\\\"" : "")) + "\"";
         }

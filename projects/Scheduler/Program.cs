@@ -66,7 +66,7 @@ namespace ZALDETIA.SchedulerNET
                 string autoloader = Path.Combine(folder, "Autoloader.exe");
                 if (!File.Exists(autoloader))
                     return "The Autoloader is missing from " + folder + ": start the scheduler from the client folder, or with SkipAutoloader.";
-                using (Process process = Process.Start(new ProcessStartInfo(autoloader, Quote(loginData.UserName) + " " + Quote(loginData.Password))
+                using (Process process = Process.Start(new ProcessStartInfo(autoloader, BaseCampCommon.FENMEROProcess.Quote(loginData.UserName) + " " + BaseCampCommon.FENMEROProcess.Quote(loginData.Password))
                     { UseShellExecute = false, WorkingDirectory = folder }))
                 {
                     process.WaitForExit();
@@ -108,15 +108,6 @@ namespace ZALDETIA.SchedulerNET
             dataAccess.ApplicationConfig = appObject.AppConfig;
             mainWindow = new FormScheduler(appObject, dataAccess, config);
             return null;
-        }
-
-        /// <summary>
-        /// In double quotes, a double quote inside and the backslashes before one or before the closing
-        /// quote escaped, as Windows and Mono read an argument back (a password ending in a backslash ran on).
-        /// </summary>
-        private static string Quote(string value)
-        {
-            return "\"" + System.Text.RegularExpressions.Regex.Replace(value, "(\\\\*)(\"|$)", m => m.Groups[1].Value + m.Groups[1].Value + (m.Groups[2].Length > 0 ? "\\\"" : "")) + "\"";
         }
 
         /// <summary>The configuration's DataAccessClass (a class deriving from BaseDataAccess, such as ZENDETODataAccess), else BaseDataAccess.</summary>
