@@ -180,7 +180,7 @@ namespace MindFusion.Scheduling.WinForms
                 if (!bounds.Contains(point))
                     continue;
                 DateTime first = new DateTime(m_dtDate.Year, m_dtDate.Month, 1).AddMonths(m);
-                int column = point.X * 7 / Math.Max(1, Width);
+                int column = Math.Min(6, point.X / Math.Max(1, Width / 7));
                 int row = (point.Y - bounds.Y) / DayHeight - 2;
                 if (row < 0)
                     return null;
