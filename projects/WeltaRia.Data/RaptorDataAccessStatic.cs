@@ -9,7 +9,8 @@ namespace WeltaRia.Data
     /// <summary>
     /// Attribute lookups in a brand's RaptorDB attribute store (AttributeDB beside the PK), in the
     /// layout 274's RaptorAttributeTableUtils writes: the key is the group and the attributes
-    /// joined by the group separator (0x1D), trailing spaces trimmed; its value an
+    /// joined by the group separator (0x1D), trailing spaces trimmed (an unset one is empty, as the
+    /// database lookups send it); its value an
     /// AttributeDataList of the rows by effective date. The three-key store (AttributeDB) keeps the
     /// value under "group␝attr1␝attr2␝attr3"; the two-key store (AttributeDB12) keeps "attr3␝value"
     /// under "group␝attr1␝attr2". The schema version is the enum name under its own key.
@@ -58,7 +59,7 @@ namespace WeltaRia.Data
         {
             byte[] value;
             AttributeDataList oRows = new AttributeDataList();
-            if (store.Get(group + mc_Delim + string.Join(mc_Delim.ToString(), attributes.Select(sAttr => sAttr.TrimEnd(' '))), out value))
+            if (store.Get(group + mc_Delim + string.Join(mc_Delim.ToString(), attributes.Select(sAttr => (sAttr ?? string.Empty).TrimEnd(' '))), out value))
             {
                 oRows.LoadBinarySerialization(value);
             }

@@ -64,13 +64,13 @@ public class LocalDataAccessTests : IDisposable
     }
 
     /// <summary>Opens the brand's local database as the configurator opens each brand (InitializeSingleDataAccess).</summary>
-    private LocalDataAccess Open(ParadigmPlusAppConfig config = null, CentralizedProductFilterRuleSet rules = null, ClientInfo client = null)
+    private LocalDataAccess Open(ParadigmPlusAppConfig config = null, CentralizedProductFilterRuleSet rules = null, ClientInfo client = null, BrandList brands = null)
     {
         LocalDataAccess data = new LocalDataAccess();
         data.WorkingPath = m_sDir;
         data.Initialize(m_sDatabase, null, null, string.Empty, new ClassFactory(), null, client, new ParadigmPerformanceList(),
             PKDataMethods.PKDLLDataMethod, config ?? new ParadigmPlusAppConfig(string.Empty, m_sDir), 5, new Hashtable(), DateTime.Today, DateTime.Today, false,
-            null, new BrandList(), 1, ManufacturerMeasurementTypes.Imperial, ManufacturerMeasurementTypes.Imperial, string.Empty, null, null,
+            null, brands ?? new BrandList(), 1, ManufacturerMeasurementTypes.Imperial, ManufacturerMeasurementTypes.Imperial, string.Empty, null, null,
             null, null, null, null, DateTime.Today, null, string.Empty, rules ?? new CentralizedProductFilterRuleSet(), WebConfiguratorContext.Unknown);
         data.PKPath = m_sDir;
         return data;
@@ -260,6 +260,28 @@ public class LocalDataAccessTests : IDisposable
             // Another unit of the same key takes the values read for the first.
             Assert.True(data.GetNFRCValues(unit(), out uFactor, out cr, out shgc, out vt, out al, out extraFields, out cpd));
             Assert.Equal(0.3f, uFactor);
+        }
+    }
+
+    [Fact]
+    public void TheRaptorAttributeStoreTakesAnUnsetAttributeAsEmptyAsTheDatabaseDoes()
+    {
+        // The brand's three-key store beside the PK (pk5\Brand\Attributes\AttributeDB), as 274's RaptorAttributeTableUtils writes it.
+        string folder = m_sDir + @"\pk5\Brand\Attributes";
+        Directory.CreateDirectory(folder);
+        using (RaptorDB.RaptorDBString32 store = new RaptorDB.RaptorDBString32(folder + @"\AttributeDB", false, false))
+        {
+            AttributeDataList rows = new AttributeDataList { new AttributeData { EffectiveDate = DateTime.MinValue, Value = "2.5" } };
+            store.Set("126\u001D\u001DCasement::3\u001DMull Offset", rows.GetBinarySerialization());
+        }
+        using (LocalDataAccess data = Open(brands: new BrandList { new Brand { BrandID = 1, BackendName = "Brand" } }))
+        {
+            data.UseRaptorDB = true;
+            data.ConfiguratorPath = m_sDir;
+            data.DLLList = new PKDLLInfoByVersionList { new PKDLLInfoByVersion { BrandID = 1, PKDLLType = PKDLLTypes.Attributes, DLLPKVersion = 5 } };
+
+            // 263's bay and bow lookup hands on a unit's series, which VB leaves Nothing; the database sends it as "".
+            Assert.Equal("2.5", data.LookupAttribute(null, "Casement::3", "Mull Offset", "126"));
         }
     }
 
