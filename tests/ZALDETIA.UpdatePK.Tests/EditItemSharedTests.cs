@@ -151,16 +151,17 @@ namespace ZALDETIA.UpdatePK.Tests
         [Fact]
         public void ReducingALinePastItsLastRevisionDate_SuggestsAFeeOfItsPricesTimesTheQuantityTakenOff()
         {
-            clsLineItemMaster line = Line(1, 5);
-            line.LineItems[0].CustomerPrice = 100;
+            // A large order: 7,500 a unit, 2,000 of 5,000 units taken off (a fee above 10,000,000).
+            clsLineItemMaster line = Line(1, 5000);
+            line.LineItems[0].CustomerPrice = 6000;
             line.LineItems[0].LastRevisionDate = DateTime.Today.AddDays(-1);
-            line.LineItems.Add(new clsLineItem { Quantity = 5, Multiplier = 1, CustomerPrice = 50 });
+            line.LineItems.Add(new clsLineItem { Quantity = 5000, Multiplier = 1, CustomerPrice = 1500 });
             clsQuotation quote = Quote(line);
             EditItemShared editor = Editor("PromptForCancelFeeIfPastLRD=\"true\"", "<ZALDETIASecurity><CanChangeOrderAfterLRD value=\"1\" /></ZALDETIASecurity>");
             double suggested = 0;
             EditItemSharedResults results = null;
 
-            MessageBoxCloser.Answer(() => editor.ChangeQuantityWithMaxCheck(quote, 3, line, null, false, -1, false, false, out results), dialog =>
+            MessageBoxCloser.Answer(() => editor.ChangeQuantityWithMaxCheck(quote, 3000, line, null, false, -1, false, false, out results), dialog =>
             {
                 if (!(dialog is ZALDETIA.QuoteManagement.CancelFee))
                     return DialogResult.Yes;
@@ -168,11 +169,11 @@ namespace ZALDETIA.UpdatePK.Tests
                 return DialogResult.OK;
             });
 
-            Assert.Equal(300, suggested);
-            Assert.Equal(3, line.Quantity);
+            Assert.Equal(15000000, suggested);
+            Assert.Equal(3000, line.Quantity);
             clsLineItem fee = quote.LineItemMasters.Single(master => master.LineItemMasterID == Assert.Single(results.AddedCancelFeeLines)).LineItems.Single();
             Assert.Equal(ConfiguratorTypes.CancellationFee, fee.ConfiguratorType);
-            Assert.Equal(300, fee.CustomerPrice);
+            Assert.Equal(15000000, fee.CustomerPrice);
         }
 
         [Fact]

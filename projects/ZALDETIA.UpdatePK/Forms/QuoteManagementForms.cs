@@ -92,7 +92,7 @@ namespace ZALDETIA.QuoteManagement
         /// <summary>Whether cancelling a line asks for a fee.</summary>
         public static bool ShowCancelFee { get; set; } = true;
 
-        private readonly NumericUpDown m_oAmount = new NumericUpDown { Dock = DockStyle.Top, Maximum = 10000000, DecimalPlaces = 2 };
+        private readonly NumericUpDown m_oAmount = new NumericUpDown { Dock = DockStyle.Top, Maximum = decimal.MaxValue, DecimalPlaces = 2 };
 
         public double Amount { get { return (double)m_oAmount.Value; } }
 
