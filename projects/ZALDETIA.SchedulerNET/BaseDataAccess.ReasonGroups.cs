@@ -70,12 +70,15 @@ namespace ZALDETIA.SchedulerNET
             }
         }
 
-        /// <summary>Saves the added and changed rows (the editors delete no code, reason or group)
-        /// through the procedure, which answers the row's key. An added row holds a negative key
+        /// <summary>Deletes the deleted rows (the editors delete a group from the tree, and a code or
+        /// reason whose name is cleared) through the procedure's Delete form, then saves the added
+        /// and changed rows through the procedure, which answers the row's key. An added row holds a negative key
         /// until then and takes the database's, which the data set's cascading relations carry into
         /// the rows that name it; a group is saved after the new parent group it names.</summary>
         private void SaveKeyedRows(DataTable Table, string KeyColumn, string ParentColumn, string Procedure, params string[] Columns)
         {
+            foreach (DataRow row in Table.Rows.Cast<DataRow>().Where(r => r.RowState == DataRowState.Deleted).ToList())
+                SaveRow("Delete" + Procedure.Substring("Save".Length), "@" + KeyColumn, row[KeyColumn, DataRowVersion.Original]);
             List<DataRow> pending = Table.Rows.Cast<DataRow>().Where(r => r.RowState == DataRowState.Added || r.RowState == DataRowState.Modified).ToList();
             while (pending.Count > 0)
             {

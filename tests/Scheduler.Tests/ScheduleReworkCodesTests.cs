@@ -83,6 +83,20 @@ namespace ZALDETIA.SchedulerNET.Tests
                     "SaveReworkCodeToGroup @ReworkCodeGroupID 41 @ReworkCodeID 40" }, m_oData.Saves);
             }
         }
+
+        [Fact]
+        public void TheReworkCodeEditorDeletesTheGroupDeletedInItsTree()
+        {
+            using (Form editor = (Form)m_oWindow.OpenScreen("Setup/Rework Codes"))
+            {
+                ToolStrip tools = Find<ToolStrip>(editor, "tsGroupTreeTools");
+                tools.Items["tsbDeleteGroup"].PerformClick();
+
+                editor.AcceptButton.PerformClick();
+
+                Assert.Equal(new[] { "DeleteReworkCodeGroup @ReworkCodeGroupID 2", "DeleteReworkCodeFromGroup @ReworkCodeGroupID 2 @ReworkCodeID 4" }, m_oData.Saves);
+            }
+        }
     }
 }
 
