@@ -25,14 +25,18 @@ namespace TormeVex
         }
 
         /// <summary>
-        /// Removes each row that holds a selected cell (the new row stays).
+        /// Removes each row that holds a selected cell (the new row stays); a bound row is deleted
+        /// through its DataRowView, as Mono's grid leaves a bound row removed from it in place.
         /// </summary>
         public static void RemoveSelectedRows(DataGridView grid)
         {
             foreach (DataGridViewRow row in grid.SelectedCells.Cast<DataGridViewCell>()
                 .Select(cell => cell.OwningRow).Distinct().Where(row => !row.IsNewRow).ToList())
             {
-                grid.Rows.Remove(row);
+                if (row.DataBoundItem is DataRowView)
+                    ((DataRowView)row.DataBoundItem).Delete();
+                else
+                    grid.Rows.Remove(row);
             }
         }
 

@@ -111,5 +111,23 @@ namespace WeltaRiaEditor.Screens.Tests
                 Assert.Equal(new[] { "PC1", "NEW", "PC2" }, Codes(form));
             }
         }
+
+        [Fact]
+        public void DeleteMarksTheSelectedRowDeletedForTheSave()
+        {
+            using (var form = ModelTable(new object[] { "PC1" }, new object[] { "PC2" }))
+            {
+                form.Show();
+                DataGridView grid = Grid(form);
+                DataTable records = (DataTable)grid.DataSource;
+                records.AcceptChanges();
+                grid.ClearSelection();
+                grid[grid.Columns["colPricecode"].Index, 0].Selected = true;
+
+                Click(form, "toolStripButtonDeleteRow");
+
+                Assert.Equal(new[] { DataRowState.Deleted, DataRowState.Unchanged }, records.Rows.Cast<DataRow>().Select(r => r.RowState).ToArray());
+            }
+        }
     }
 }
