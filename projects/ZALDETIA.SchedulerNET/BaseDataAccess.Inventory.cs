@@ -210,11 +210,13 @@ namespace ZALDETIA.SchedulerNET
             return Query("GetNewInventoryCountParts", "@ItemMasterIDs", string.Join(",", ItemMasterIDs), "@BranchID", BranchID);
         }
 
-        /// <summary>Saves the count's header row, then its parts and their tags (none when null), each with its own columns as parameters
+        /// <summary>Saves the count's header row, deletes its deleted parts (a part's delete takes its tags), then saves its parts and their tags (none when null), each with its own columns as parameters
         /// (its name, dates, flags; a part's location, unit and count, a tag's number and count) and the count's ID.</summary>
         public virtual void SaveInventoryCount(DataRow InventoryCount, DataTable Parts, DataTable PartsTags)
         {
             Execute("SaveInventoryCount", RowParameters(InventoryCount));
+            foreach (DataRow part in Parts == null ? new DataRow[0] : Parts.Select(null, null, DataViewRowState.Deleted))
+                Execute("DeleteInventoryCountPart", "@InventoryCountPartID", part["InventoryCountPartID", DataRowVersion.Original]);
             foreach (DataRow part in Parts == null ? new DataRow[0] : Parts.Select())
                 Execute("SaveInventoryCountPart", CountLineParameters(InventoryCount, part));
             foreach (DataRow tag in PartsTags == null ? new DataRow[0] : PartsTags.Select())

@@ -93,6 +93,38 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal("T2", data.CountSaves[3].Item2["@TagNumber"]);
         }
 
+        [Fact]
+        public void ATaggedPartLeftWithoutTagsIsDeletedByTheCountsSave()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            data.InventoryCounts = Table("InventoryCountID:Int32,Name:String,StartDate:DateTime,EndDate:DateTime,Closed:Boolean,ExceedsTolerance:Boolean,HasUncountedParts:Boolean",
+                1, "Running", DateTime.Today, DateTime.Today, false, false, false);
+            data.CountParts = Table("InventoryCountPartID:Int32,ItemMasterID:Int32,BranchID:Int32,PartCount:Decimal,UsesTags:Boolean,DisplayUnitOfMeasureID:Int32,OnHandQuantity:Double,"
+                + "ActualTolerance:Decimal,MinTolerance:Decimal,MaxTolerance:Decimal,CountMinTolerance:Decimal,CountMaxTolerance:Decimal", 6, 8, 2, 3m, true, 12, 24.0, DBNull.Value, 0m, 0m, 0m, 0m);
+            data.CountParts.AcceptChanges();
+            data.CountTags = Table("ID:Int32,BranchID:Int32,SubLocationID:Int32,InventoryCountPartID:Int32,Code:String,TagCount:Decimal,DisplayUnitOfMeasureID:Int32,TagNumber:String,TagNotes:String");
+            data.CountTags.Rows.Clear();
+            data.Units = Table("UnitID:Int32,ConversionFactor:Decimal", 12, 12m);
+
+            using (Form form = new Form())
+            using (ctrlInventoryCounts control = new ctrlInventoryCounts())
+            {
+                form.Controls.Add(control);
+                control.Initialize(data, null);
+                form.Show();
+                Find<DataGridView>(control, "dgvCount").Rows[0].Selected = true;
+                MessageBoxCloser.Answer(() => control.GetType().GetMethod("tsbtnInventoryTags_Click", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                    .Invoke(control, new object[] { control, EventArgs.Empty }), dialog =>
+                    {
+                        dialog.GetType().GetMethod("butAccept_Click", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(dialog, new object[] { dialog, EventArgs.Empty });
+                        return dialog.DialogResult;
+                    });
+            }
+
+            Assert.Equal(new[] { "SaveInventoryCount", "DeleteInventoryCountPart" }, data.CountSaves.Select(c => c.Item1));
+            Assert.Equal(6, data.CountSaves[1].Item2["@InventoryCountPartID"]);
+        }
+
         private static InventoryTransaction Transaction(InventoryTransactionDocType Type, string Reason, double OnHand, double Available)
         {
             return new InventoryTransaction { DocumentType = Type, Reason = Reason, OnHandQuantity = OnHand, AvailableQuantity = Available, ChangedDate = DateTime.Today, Branch = "Main" };

@@ -203,12 +203,12 @@ namespace ZALDETIA.SchedulerNET.Tests
             return branches;
         }
 
-        /// <summary>The inventory count saves (SaveInventoryCount, ...Part, ...PartTag), each procedure with its parameters by name.</summary>
+        /// <summary>The inventory count saves (SaveInventoryCount, ...Part, ...PartTag, DeleteInventoryCountPart), each procedure with its parameters by name.</summary>
         public List<Tuple<string, Dictionary<string, object>>> CountSaves = new List<Tuple<string, Dictionary<string, object>>>();
 
         protected override int Execute(string procedure, params object[] parameters)
         {
-            if (!procedure.StartsWith("SaveInventoryCount"))
+            if (!procedure.StartsWith("SaveInventoryCount") && !procedure.StartsWith("DeleteInventoryCount"))
                 return base.Execute(procedure, parameters);
             Dictionary<string, object> values = new Dictionary<string, object>();
             for (int i = 0; i + 1 < parameters.Length; i += 2)
