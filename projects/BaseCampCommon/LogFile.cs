@@ -5,8 +5,8 @@ using System.IO;
 namespace BaseCampCommon
 {
     /// <summary>
-    /// A Base Camp log: one line per entry, "time|text...", the time in the invariant culture so that the
-    /// service can purge old lines. Errors are also queued as e-mail to EmailAddresses when it is set.
+    /// A Base Camp log: one line per entry, "time|text...", the time year first (yyyy-MM-dd HH:mm:ss), which both of
+    /// the service's purges read back: one in the invariant culture, the history's in the machine's. Errors are also queued as e-mail to EmailAddresses when it is set.
     /// </summary>
     public class LogFile
     {
@@ -30,7 +30,7 @@ namespace BaseCampCommon
         {
             lock (m_oLocker)
             {
-                File.AppendAllText(m_sPath, DateTime.Now.ToString(CultureInfo.InvariantCulture) + "|" + (Text ?? string.Empty).Replace("\r", "").Replace("\n", " ") + Environment.NewLine);
+                File.AppendAllText(m_sPath, DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) + "|" + (Text ?? string.Empty).Replace("\r", "").Replace("\n", " ") + Environment.NewLine);
             }
         }
 

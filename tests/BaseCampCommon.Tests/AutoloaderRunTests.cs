@@ -65,9 +65,9 @@ namespace BaseCampCommon.Tests
             WriteProgram("AutoloaderUpdater.exe", 0);
             WriteProgram("Autoloader.exe", 5);
             // an entry older than the 90 days the history keeps, in the log's own format
-            File.WriteAllText(Path.Combine(m_sAppPath, "ServiceLogs", "history.log"), DateTime.Now.AddDays(-91).ToString(CultureInfo.InvariantCulture) + "|Client1|demo|old|ErrorOccurred\n");
+            File.WriteAllText(Path.Combine(m_sAppPath, "ServiceLogs", "history.log"), DateTime.Now.AddDays(-91).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) + "|Client1|demo|old|ErrorOccurred\n");
             // and one older than the 60 minutes the recent log keeps
-            File.WriteAllText(Path.Combine(m_sAppPath, "ServiceLogs", "recent.log"), DateTime.Now.AddMinutes(-61).ToString(CultureInfo.InvariantCulture) + "|Client1|demo|old|ErrorOccurred\n");
+            File.WriteAllText(Path.Combine(m_sAppPath, "ServiceLogs", "recent.log"), DateTime.Now.AddMinutes(-61).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) + "|Client1|demo|old|ErrorOccurred\n");
 
             string sHistory = RunAutoloaders();
 
