@@ -252,6 +252,19 @@ namespace GarvaFen.Tests
             Assert.Equal(new[] { "Patio", "Windows" }, Update(new[] { new[] { "Windows", "Patio" }, new[] { "Windows", "Patio", "Doors" }, new[] { "Doors" } }));
         }
 
+        [Fact]
+        public void AQuoteSavedWithoutAHeaderOpens()
+        {
+            Server oServer = new Server();
+            clsApplicationObject oAppObject = Manufacturer(oServer, string.Empty);
+            oAppObject.DataAccess = oServer;
+            // The client opens a quote so: a quote of the user, into which 030's LoadQuote reads the saved one.
+            clsQuotation oQuote = new clsQuotation(new PersonalInfoTag());
+            oQuote.LoadSerialization(new clsQuotation { QuotationID = Guid.NewGuid() }.GetSerialization());
+
+            Assert.True(m_oPoints.AfterQuoteOpen(oQuote, oAppObject));
+        }
+
         private const string CustomHeader = "<QuoteHeaderXML><QuoteHeaderData><QuoteHeader><customcontrol><CustomQuoteHeader>{0}</CustomQuoteHeader></customcontrol></QuoteHeader></QuoteHeaderData></QuoteHeaderXML>";
 
         [Fact]

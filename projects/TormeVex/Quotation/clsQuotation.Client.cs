@@ -12,8 +12,8 @@ namespace TormeVex.Quotation
             QuoteHeader = new clsQuoteHeader();
         }
 
-        /// <summary>A quote worked on by the user and machine of the tag.</summary>
-        public clsQuotation(PersonalInfoTag oPIT)
+        /// <summary>A quote worked on by the user and machine of the tag (with its empty header, as above: a loaded quote saved without one keeps it).</summary>
+        public clsQuotation(PersonalInfoTag oPIT) : this()
         {
             PIT = oPIT;
         }
