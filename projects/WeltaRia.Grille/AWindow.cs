@@ -191,7 +191,14 @@ namespace WeltaRia
             set { Height = value - StartY; }
         }
 
-        public string SeriesName { get; set; }
+        private string seriesName;
+
+        /// <summary>The unit's series: its window set's (which the data load and the saved set carry; a unit saves only its series ID), unless set on the unit.</summary>
+        public string SeriesName
+        {
+            get { return seriesName ?? ParentWindowset?.SeriesName; }
+            set { seriesName = value; }
+        }
         public string SeriesDisplayName { get; set; }
         public string ProductTypeDisplayName { get; set; }
         public string BaseProductTypeDisplayName { get; set; }

@@ -132,10 +132,10 @@ Public Class QuestionFilteringTests
             tree.Rows.Add("Casement", 0)
             asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New System.Collections.Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
             asUnit.PropertyBag = New System.Collections.Hashtable
-            Dim windowset As New Windowset With {.Name = "Casement", .DisplayName = "Casement"}
+            ' The series is the window set's, as the data load and a saved set give it; the unit carries none of its own.
+            Dim windowset As New Windowset With {.Name = "Casement", .DisplayName = "Casement", .SeriesName = "Vivante Windows and Doors"}
             windowset.Windows.Add(unit)
             asUnit.ParentWindowset = windowset
-            asUnit.SeriesName = "Vivante Windows and Doors"
             asUnit.Height = 60
             Dim hardware As New QuestionGroup With {.BackendName = "Hardware-Accessories"}
             Dim location As New Question With {.BackendName = "Window Handle Location", .QuestionType = QuestionTypes.Standard_Question}
