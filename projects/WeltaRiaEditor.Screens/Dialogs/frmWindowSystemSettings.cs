@@ -63,6 +63,7 @@ namespace WeltaRiaEditor
         private void butSave_Click(object sender, EventArgs e)
         {
             grdSettings.EndEdit();
+            BindingContext[m_dtSettings].EndCurrentEdit();
             using (SqlConnection conn = m_AO.GetOpenBrandPPConnection())
             using (SqlCommand cmd = new SqlCommand(SelectSql, conn))
             {
