@@ -27,7 +27,7 @@ namespace ZALDETIA.SchedulerNET
             Controls.Add(buttons);
             AcceptButton = btnOK;
             CancelButton = cancel;
-            btnOK.Click += (sender, e) => { if (m_bEdit) Commit(); };
+            btnOK.Click += (sender, e) => { if (m_bEdit) { EndCurrentEdits(Editor); Commit(); } };
         }
 
         /// <summary>Runs the editor's Initialize. Mono's DataGridView sizes a bound grid's columns to
@@ -52,6 +52,18 @@ namespace ZALDETIA.SchedulerNET
                     Grids[(DataGridView)child] = ((DataGridView)child).AutoSizeColumnsMode;
                 Walk(child, Grids);
             }
+        }
+
+        /// <summary>Ends the edit of each grid's current row, as TrackPointMaintenance's tabs do before their save: a cell
+        /// typed last reaches its row view when OK takes the focus, but the row stays in edit and the save skipped it.
+        /// The grid's empty new row is left, as a blank row would be saved.</summary>
+        private static void EndCurrentEdits(Control Editor)
+        {
+            var grids = new System.Collections.Generic.Dictionary<DataGridView, DataGridViewAutoSizeColumnsMode>();
+            Walk(Editor, grids);
+            foreach (DataGridView grid in grids.Keys)
+                if (grid.DataSource != null && grid.CurrentRow != null && !grid.CurrentRow.IsNewRow)
+                    grid.BindingContext[grid.DataSource, grid.DataMember].EndCurrentEdit();
         }
 
         protected abstract void Commit();

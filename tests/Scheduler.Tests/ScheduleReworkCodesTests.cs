@@ -83,6 +83,21 @@ namespace ZALDETIA.SchedulerNET.Tests
                     "SaveReworkCodeToGroup @ReworkCodeGroupID 41 @ReworkCodeID 40" }, m_oData.Saves);
             }
         }
+
+        [Fact]
+        public void TheReworkCodeEditorsOkSavesTheCodeWhoseCellWasJustTyped()
+        {
+            using (Form editor = (Form)m_oWindow.OpenScreen("Setup/Rework Codes"))
+            {
+                // A typed cell reaches its row view as the grid commits it when OK takes the focus; the row is still in edit.
+                DataGridView grid = Find<DataGridView>(editor, "dgvCodes");
+                ((DataRowView)grid.Rows[0].DataBoundItem)["Description"] = "Cracked";
+
+                editor.AcceptButton.PerformClick();
+
+                Assert.Equal(new[] { "SaveReworkCode @ReworkID 4 @Name R1 @Description Cracked" }, m_oData.Saves);
+            }
+        }
     }
 }
 
