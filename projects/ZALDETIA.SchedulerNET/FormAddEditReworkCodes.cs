@@ -56,14 +56,14 @@ namespace ZALDETIA.SchedulerNET
 
         /// <summary>Ends the edit of each grid's current row, as TrackPointMaintenance's tabs do before their save: a cell
         /// typed last reaches its row view when OK takes the focus, but the row stays in edit and the save skipped it.
-        /// The grid's empty new row is left, as a blank row would be saved.</summary>
+        /// A new row is left as the grid keeps it (ending it would add the grid's empty new row).</summary>
         private static void EndCurrentEdits(Control Editor)
         {
             var grids = new System.Collections.Generic.Dictionary<DataGridView, DataGridViewAutoSizeColumnsMode>();
             Walk(Editor, grids);
             foreach (DataGridView grid in grids.Keys)
-                if (grid.DataSource != null && grid.CurrentRow != null && !grid.CurrentRow.IsNewRow)
-                    grid.BindingContext[grid.DataSource, grid.DataMember].EndCurrentEdit();
+                if (grid.CurrentRow != null && grid.CurrentRow.DataBoundItem is System.Data.DataRowView view && view.IsEdit && !view.IsNew)
+                    view.EndEdit();
         }
 
         protected abstract void Commit();

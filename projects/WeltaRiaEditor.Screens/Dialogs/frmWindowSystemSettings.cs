@@ -63,7 +63,8 @@ namespace WeltaRiaEditor
         private void butSave_Click(object sender, EventArgs e)
         {
             grdSettings.EndEdit();
-            BindingContext[m_dtSettings].EndCurrentEdit();
+            if (grdSettings.CurrentRow != null && grdSettings.CurrentRow.DataBoundItem is DataRowView view && view.IsEdit && !view.IsNew)
+                view.EndEdit();
             using (SqlConnection conn = m_AO.GetOpenBrandPPConnection())
             using (SqlCommand cmd = new SqlCommand(SelectSql, conn))
             {
