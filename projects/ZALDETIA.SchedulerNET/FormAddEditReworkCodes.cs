@@ -27,7 +27,7 @@ namespace ZALDETIA.SchedulerNET
             Controls.Add(buttons);
             AcceptButton = btnOK;
             CancelButton = cancel;
-            btnOK.Click += (sender, e) => { if (m_bEdit) Commit(); };
+            btnOK.Click += (sender, e) => { if (m_bEdit) { EndCurrentEdits(Editor); Commit(); } };
         }
 
         /// <summary>Runs the editor's Initialize. Mono's DataGridView sizes a bound grid's columns to
@@ -52,6 +52,18 @@ namespace ZALDETIA.SchedulerNET
                     Grids[(DataGridView)child] = ((DataGridView)child).AutoSizeColumnsMode;
                 Walk(child, Grids);
             }
+        }
+
+        /// <summary>Ends the edit of each grid's current row, as TrackPointMaintenance's tabs do before their save: a cell
+        /// typed last reaches its row view when OK takes the focus, but the row stays in edit and the save skipped it.
+        /// A new row is left as the grid keeps it (ending it would add the grid's empty new row).</summary>
+        private static void EndCurrentEdits(Control Editor)
+        {
+            var grids = new System.Collections.Generic.Dictionary<DataGridView, DataGridViewAutoSizeColumnsMode>();
+            Walk(Editor, grids);
+            foreach (DataGridView grid in grids.Keys)
+                if (grid.CurrentRow != null && grid.CurrentRow.DataBoundItem is System.Data.DataRowView view && view.IsEdit && !view.IsNew)
+                    view.EndEdit();
         }
 
         protected abstract void Commit();
