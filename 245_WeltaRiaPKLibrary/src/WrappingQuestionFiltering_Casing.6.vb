@@ -310,7 +310,7 @@ Partial Public Class WrappingQuestionFiltering_Casing
 
             ' This runs after the visibility branches, so it applies even when the question was
             ' hidden above. It uses the first unit's frame radius; 17.75 is the cutoff.
-            If Not oSMG.WIDs(0).Dimensions("Frame Radius") Is Nothing AndAlso strSeries = "Latitude Series" And blnHasRadiusHead = True And oSMG.WIDs(0).Dimensions("Frame Radius").Value < 17.75 Then
+            If Not oSMG.WIDs(0).Dimensions("Frame Radius") Is Nothing AndAlso strSeries = "Latitude Series" And blnHasRadiusHead = True AndAlso oSMG.WIDs(0).Dimensions("Frame Radius").Value < 17.75 Then
                 Casing.Answers("3 1/2" & Chr(34) & " Flat Casing").Visible = False
             End If
 

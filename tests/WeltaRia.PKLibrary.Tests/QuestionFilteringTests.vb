@@ -441,6 +441,21 @@ Public Class QuestionFilteringTests
     End Sub
 
     <Fact>
+    Public Sub TheCasingFilterHidesTheExteriorCasingOfAClassicRectangle()
+        Using database As New LocalDatabase()
+            ' A rectangle: the unit holds no "Frame Radius" dimension.
+            Dim unit = WrappedUnit(database, "Casement", "Classic Series", {"Unit|Unit Type|Complete Unit"}, {"Jamb Depth|4 9/16"""})
+            unit.Dimensions = New DimensionList
+            Dim casing As New Question With {.BackendName = "Exterior Casing Accessories", .Visible = True}
+            casing.Answers.Add(New Answer With {.BackendName = "No Casing", .Visible = True})
+
+            RunCasingCheck("Validate_CasingQuestion", unit, casing, "Classic Series")
+
+            Assert.False(casing.Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ADealerSeesTheApproverOfAnApprovedWoodPartRadius()
         Dim filter As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1003", "WindowQuestionFiltering_Unit", 0)
         Dim unit As New Window
