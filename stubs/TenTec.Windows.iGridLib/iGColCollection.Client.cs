@@ -1,6 +1,6 @@
 // Members of the iGrid stand-in's column collection (see iGrid.cs) that 078's workflow tasks tab
 // and 278's rule condition grid call: a text column added by key and header text, whose cell
-// style then takes part in editing (see iGrid.Editor.cs).
+// style then takes part in editing (see iGrid.Editor.cs); the frozen area holds it where its index falls.
 using System.Windows.Forms;
 
 namespace TenTec.Windows.iGridLib
@@ -16,6 +16,7 @@ namespace TenTec.Windows.iGridLib
         {
             DataGridViewColumn column = NewTextColumn(key, text);
             m_oOwner.Grid.Columns.Insert(index, column);
+            m_oOwner.FrozenArea.Freeze(column);
             m_oOwner.HookColStyles();
             m_oOwner.ApplyAutoWidth();
             return iGCol.Of(m_oOwner, column);

@@ -106,5 +106,18 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
             Assert.Equal(new object[] { QuestionConditionTypes.FreeText, "Bl*", "Bl*", ConditionTypes.Like },
                 new object[] { source.QuestionConditionType, source.AnswerValue, rule.ConditionInformation.RuleConditionSearchString, rule.ConditionInformation.ConditionTypes.SourceQuestionCondition });
         }
+
+        [Fact]
+        public void TheConditionGridKeepsItsCaseAndFieldColumnsInPlaceWhenScrolledSideways()
+        {
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.PriceModifier, GroupName = "Mulls", PriceModType = PriceModTypes.PerMull, ActionInformation = new PricingRuleAction() };
+            var form = new Forms.RuleDetailsForm(false, WeltaRiaEditor.Tests.EditorMemory.Editor());
+            form.Show();
+            form.SourceRuleDefinition = rule;
+            var grid = (iGrid)form.Controls.Find("iGridConditions", true).Single();
+
+            // The control freezes two columns before it adds them.
+            Assert.Equal(new[] { true, true, false }, grid.Controls.OfType<DataGridView>().Single().Columns.Cast<DataGridViewColumn>().Take(3).Select(column => column.Frozen));
+        }
     }
 }
