@@ -82,8 +82,8 @@ namespace WeltaRia.ClientApplication
         /// <summary>
         /// A new, empty quote of the user: the new-quote form names it, the programming points'
         /// AfterNewQuote runs, then their save hooks around its save to the local database (BeforeQuoteSave
-        /// first), and it joins the project tree and opens. Guid.Empty when the form is cancelled, a
-        /// hook refuses or the quote can't open.
+        /// first), and it joins the project tree and opens (the after-save hooks run whether it opens or
+        /// not, as for a copy). Guid.Empty when the form is cancelled, a hook refuses or the quote can't open.
         /// </summary>
         public Guid CreateNewQuote()
         {
@@ -103,11 +103,10 @@ namespace WeltaRia.ClientApplication
             m_oProgrammingPoints.BeforeQuoteSaveEvent(oSaveQuoteInfo);
             oSQO.SaveQuote(oNewQuote, true, true);
             projectControl1.AddRecentQuotes(new ArrayList { oNewQuote.QuotationID });
-            if (!Current_OpenQuote(oNewQuote.QuotationID, false, null, true, true, false, true, false, string.Empty, false))
-                return Guid.Empty;
+            bool bOpened = Current_OpenQuote(oNewQuote.QuotationID, false, null, true, true, false, true, false, string.Empty, false);
             m_oProgrammingPoints.AfterQuoteSaveEvent(oSaveQuoteInfo);
             m_oProgrammingPoints.AfterQuoteSave(oNewQuote, AppObject);
-            return oNewQuote.QuotationID;
+            return bOpened ? oNewQuote.QuotationID : Guid.Empty;
         }
 
         /// <summary>A vendor's system asks for a new quote (the host's CreateQuote); it is made on the window's thread.</summary>

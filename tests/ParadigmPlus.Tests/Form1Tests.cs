@@ -360,6 +360,21 @@ namespace ParadigmPlus.Tests
         }
 
         [Fact]
+        public void ANewQuoteSavedButRefusedItsOpenStillEndsTheSaveHooks()
+        {
+            LaunchRecorder.SaveHooks.Clear();
+            Guid gQuoteID = Guid.NewGuid();
+            InDialog<FormNewQuote>(() => gQuoteID = m_oForm.CreateNewQuote(), oDialog =>
+            {
+                oDialog.Controls["QuoteName"].Text = "Refused";
+                oDialog.DialogResult = DialogResult.OK;
+            });
+            Assert.Equal(Guid.Empty, gQuoteID);
+            // AfterQuoteSave ends the save state BeforeQuoteSaveEvent began (CydeTro's SavingQuote).
+            Assert.Equal(new[] { "AfterNewQuote", "BeforeQuoteSave", "BeforeQuoteSaveEvent", "AfterQuoteSave" }, LaunchRecorder.SaveHooks);
+        }
+
+        [Fact]
         public void TheCopyRunsTheSaveHooksAndTheCopyAndTheAlternateAreNotSavedWhenBeforeQuoteSaveRefuses()
         {
             clsQuotation oQuote = SaveQuoteWithLines("Windows");
