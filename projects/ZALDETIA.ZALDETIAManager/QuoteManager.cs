@@ -45,7 +45,8 @@ namespace ZALDETIA.ZALDETIAManager
         /// Loads the quote of quote.QuotationID, after locking it for this user when the options
         /// ask for it. Locally the quote file is read with its lines unless LoadQuoteWithoutLines;
         /// on the server the quote is read without its lines (LoadAllLineItemMasters reads them).
-        /// fileNotFound tells a missing local quote file from another failure.
+        /// fileNotFound tells a missing local quote file from another failure. A load that fails or
+        /// throws gives the lock back.
         /// </summary>
         public LoadQuoteStatus Load(ref clsQuotation quote, LineLoadingOptions loadingOptions, out bool fileNotFound)
         {
@@ -59,13 +60,19 @@ namespace ZALDETIA.ZALDETIAManager
                         : reason == LockReason.ForMe ? LoadQuoteStatus.LockedByThisUser : LoadQuoteStatus.LockedByAnotherUser;
                 }
             }
-            bool loaded;
-            if (IsRunningLocally)
-                loaded = ((clsDataAccess)oDA).LoadQuote(ref quote, !loadingOptions.LoadQuoteWithoutLines, loadingOptions.LoadUnitConfigurations, ref fileNotFound);
-            else
-                loaded = Remote.LoadQuoteWithoutLineInformation(ref quote);
-            if (!loaded && loadingOptions.CheckLocking)
-                oDA.UnlockQuote(quote.QuotationID, oDA.UserID);
+            bool loaded = false;
+            try
+            {
+                if (IsRunningLocally)
+                    loaded = ((clsDataAccess)oDA).LoadQuote(ref quote, !loadingOptions.LoadQuoteWithoutLines, loadingOptions.LoadUnitConfigurations, ref fileNotFound);
+                else
+                    loaded = Remote.LoadQuoteWithoutLineInformation(ref quote);
+            }
+            finally
+            {
+                if (!loaded && loadingOptions.CheckLocking)
+                    oDA.UnlockQuote(quote.QuotationID, oDA.UserID);
+            }
             return loaded ? LoadQuoteStatus.Success : LoadQuoteStatus.Error;
         }
 

@@ -30,5 +30,26 @@ namespace ZALDETIA.ZALDETIAManager.Tests
 
             Assert.Equal(expected, status);
         }
+
+        /// <summary>The server database, whose lock is taken but whose quote can't be read (no connection).</summary>
+        private class UnreachableServer : ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL
+        {
+            public bool Unlocked;
+            public override bool LockQuoteExclusive(Guid quoteID, Guid userID) { return true; }
+            public override void UnlockQuote(Guid quoteID, Guid userID) { Unlocked = true; }
+        }
+
+        /// <summary>A load that throws (the caller shows the error) gives the lock back, or the next open finds the quote locked by this user.</summary>
+        [Fact]
+        public void AQuoteWhoseLoadThrowsIsUnlocked()
+        {
+            clsQuotation quote = new clsQuotation { QuotationID = Guid.NewGuid() };
+            bool fileNotFound;
+            UnreachableServer server = new UnreachableServer();
+
+            Assert.ThrowsAny<Exception>(() => new QuoteManager(server).Load(ref quote, new LineLoadingOptions { CheckLocking = true }, out fileNotFound));
+
+            Assert.True(server.Unlocked);
+        }
     }
 }
