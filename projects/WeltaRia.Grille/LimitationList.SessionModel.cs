@@ -18,7 +18,7 @@ namespace WeltaRia
 
         public bool Remove(object limitation)
         {
-            return Remove((Limitations)limitation);
+            return base.Remove((Limitations)limitation);
         }
     }
 }
