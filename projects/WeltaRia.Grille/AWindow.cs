@@ -66,13 +66,15 @@ namespace WeltaRia
 
         public int SeriesID { get; set; }
 
-        public int ProductTypeID { get; set; }
+        // The IDs are the catalog's numbers of the unit's product type, shape, base type and
+        // configuration, which the load sets (140 casts the same columns to these enums).
+        public int ProductTypeID { get { return (int)ProductType; } set { ProductType = (ProductTypes)value; } }
 
-        public int ShapeID { get; set; }
+        public int ShapeID { get { return (int)Shape; } set { Shape = (WindowTypes)value; } }
 
-        public int BaseProductTypeID { get; set; }
+        public int BaseProductTypeID { get { return (int)BaseProductType; } set { BaseProductType = (ProductTypes)value; } }
 
-        public int ProductConfigurationID { get; set; }
+        public int ProductConfigurationID { get { return (int)ProductConfiguration; } set { ProductConfiguration = (ProductConfigurations)value; } }
 
         public int EntryDoorGroupID { get; set; }
 

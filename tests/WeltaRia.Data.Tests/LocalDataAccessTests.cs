@@ -264,6 +264,29 @@ public class LocalDataAccessTests : IDisposable
     }
 
     [Fact]
+    public void AUnitsNFRCValuesAreThoseOfItsShape()
+    {
+        // The shape's row is more specific than the series' row of the same group.
+        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.NFRCChangesFileVersion2_69,
+                "CREATE TABLE NFRCValues (GroupID int, UFactor real, CR real, SHGC real, VT real, AL real, ExtraFields text, CPD text, SeriesID int, ProductTypeID int, ShapeID int, BaseProductTypeID int, ProductConfigurationID int)",
+                "INSERT INTO NFRCValues VALUES (5, 0.3, 50, 0.25, 0.5, 0.1, '', 'CPD-1', 2, NULL, NULL, NULL, NULL)",
+                "INSERT INTO NFRCValues VALUES (5, 0.2, 50, 0.25, 0.5, 0.1, '', 'CPD-2', 2, NULL, " + (int)WindowTypes.Circle + ", NULL, NULL)",
+                "CREATE TABLE NFRCGroupsToQandA (GroupID int, QuestionGroupBackendName text, QuestionBackendName text, AnswerBackendName text)",
+                "INSERT INTO NFRCGroupsToQandA VALUES (5, 'MAIN', 'GLASS', 'LOWE')");
+        using (LocalDataAccess data = Open())
+        {
+            float uFactor, cr, shgc, vt, al;
+            string extraFields, cpd;
+            QuestionGroup main = new QuestionGroup();
+            main.Questions.Add(new Question { BackendName = "GLASS", CurrentAnswer = new Answer { BackendName = "LOWE" } });
+            Unit window = new Unit { SeriesID = 2, Shape = WindowTypes.Circle };
+            window.QuestionGroups.Add(main);
+            Assert.True(data.GetNFRCValues(window, out uFactor, out cr, out shgc, out vt, out al, out extraFields, out cpd));
+            Assert.Equal(new object[] { 0.2f, "CPD-2" }, new object[] { uFactor, cpd });
+        }
+    }
+
+    [Fact]
     public void TheRaptorAttributeStoreTakesAnUnsetAttributeAsEmptyAsTheDatabaseDoes()
     {
         // The brand's three-key store beside the PK (pk5\Brand\Attributes\AttributeDB), as 274's RaptorAttributeTableUtils writes it.
