@@ -56,10 +56,12 @@ namespace WeltaRia.Grille
             window.Grilleapp = grilleApp;
         }
 
-        /// <summary>Makes the grille pattern the window's current one.</summary>
+        /// <summary>Makes the grille pattern the window's current one, laid out over that window's glass (one list, as 218's ReorderGlass keeps them).</summary>
         public virtual void ApplyGrillePatternToWindow(AWindow window, AGrillePattern grillePattern)
         {
             window.Grillepattern = grillePattern;
+            grillePattern.window = window;
+            grillePattern.glass = window.glass;
         }
     }
 }

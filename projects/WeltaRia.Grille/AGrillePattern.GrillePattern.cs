@@ -2,9 +2,10 @@ namespace WeltaRia
 {
     public abstract partial class AGrillePattern
     {
-        /// <summary>The window and grille app the pattern is laid out for.</summary>
+        /// <summary>The window and grille app the pattern is laid out for: the window's app unless set on the pattern.</summary>
         public AWindow window { get; set; }
-        public AGrilleApp Grilleapp { get; set; }
+        private AGrilleApp grilleapp;
+        public AGrilleApp Grilleapp { get { return grilleapp ?? window?.Grilleapp; } set { grilleapp = value; } }
 
         /// <summary>The primes the pattern draws (its bars, its image).</summary>
         public ZALDETIA.Controls.RenderControl.Primes.PrimeContainer oPC { get; set; } = new ZALDETIA.Controls.RenderControl.Primes.PrimeContainer();

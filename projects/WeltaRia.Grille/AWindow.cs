@@ -128,6 +128,7 @@ namespace WeltaRia
             copy.AllGrillePatterns.AddRange(AllGrillePatterns.ConvertAll(pattern => pattern.Clone(dataAccess)));
             copy.Grillepattern = Grillepattern == null ? null : copy.GetGrillePattern(Grillepattern.GPI) ?? Grillepattern.Clone(dataAccess);
             copy.glass = new List<Glass>(glass);
+            if (copy.Grillepattern != null) { copy.Grillepattern.window = copy; copy.Grillepattern.glass = copy.glass; }
             copy.SubUnits = new SubUnitList();
             copy.SubUnits.AddRange(SubUnits);
             copy.LeftMulls = new MullList(LeftMulls);

@@ -241,16 +241,14 @@ Public Class RectanglePatternTests
         Dim app As New clsGrilleApp With {.BarThickness = 0.75F, .DisplayName = "Flat"}
         app.Questions.Add(NewQuestion("Bar Size", QuestionTypes.PickList, "3/4"""))
         Dim pattern = CType(NewFactory().GetObject("grillepattern", id, "", 0), AGrillePattern)
-        pattern.window = window
         pattern.DisplayName = "Two By Two"
         pattern.LibraryObject = New TestLibrary With {.DataAccess = New TestDataAccess}
         pattern.DataAccess = pattern.LibraryObject.DataAccess
         window.DataAccess = pattern.DataAccess
         window.LibraryObject = pattern.LibraryObject
-        pattern.Grilleapp = app
-        window.Grilleapp = app
-        window.Grillepattern = pattern
-        pattern.glass = window.glass
+        ' As the data load applies a window's grille preferences (140's ApplyGrillePreferences).
+        engine.ApplyGrilleAppToWindow(window, app)
+        engine.ApplyGrillePatternToWindow(window, pattern)
         pattern.Questions.Add(NewQuestion("Grille Division Type", QuestionTypes.PickList, "Custom", "Typical", "Custom Specify", "None", "Typical Perimeter"))
         pattern.Questions.Add(NewQuestion("Number Wide", QuestionTypes.PickList, "0", "1", "2", "3"))
         pattern.Questions.Add(NewQuestion("Number High", QuestionTypes.PickList, "0", "1", "2", "3"))
