@@ -50,6 +50,7 @@ namespace TrackPointMaintenance
             // EndCurrentEdit then commits the current row to the DataTable. After this, RowState
             // reflects the user's latest change before AllParentBranchesValid runs.
             this.Validate();
+            dgvParentBranches.EndEdit();
             if (dgvParentBranches != null && dgvParentBranches.BindingContext != null)
             {
                 dgvParentBranches.BindingContext[dgvParentBranches.DataSource, dgvParentBranches.DataMember].EndCurrentEdit();

@@ -39,6 +39,7 @@ namespace TrackPointMaintenance
         public void CommitCurrentChanges()
         {
             this.Validate();
+            dgvBranches.EndEdit();
             if (dgvBranches.DataSource != null && dgvBranches.BindingContext != null)
             {
                 dgvBranches.BindingContext[dgvBranches.DataSource, dgvBranches.DataMember].EndCurrentEdit();

@@ -52,6 +52,7 @@ namespace TrackPointMaintenance
         public void CommitCurrentChanges()
         {
             this.Validate();
+            dgvItemMasters.EndEdit();
             if (dgvItemMasters.DataSource != null && dgvItemMasters.BindingContext != null)
             {
                 dgvItemMasters.BindingContext[dgvItemMasters.DataSource, dgvItemMasters.DataMember].EndCurrentEdit();

@@ -152,6 +152,36 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void SavingCommitsANameStillBeingTypedInTheBranchesAndParentBranchesGrids()
+        {
+            DataSet ds = TrackPointData();
+            ds.Tables["ItemGroups"].Columns.Add("Name");
+            DataTable parents = ds.Tables["ParentBranches"];
+            parents.Columns.Add("Name");
+            parents.Columns.Add("IsActive", typeof(bool));
+            parents.Rows.Add(1, "East", true);
+            ds.AcceptChanges();
+            using (Form form = new Form())
+            using (ParentBranchesControl parentBranches = new ParentBranchesControl())
+            using (BranchesControl branches = new BranchesControl())
+            {
+                form.Controls.Add(branches);
+                branches.Initialize(ds, null);
+                DataGridView parentGrid = Tab(form, parentBranches, () => parentBranches.Initialize(ds, Config(), null), "dgvParentBranches");
+                foreach (Tuple<DataGridView, Action> tab in new[] { Tuple.Create(parentGrid, (Action)parentBranches.CommitCurrentChanges), Tuple.Create(branches.Controls.OfType<DataGridView>().Single(), (Action)branches.CommitCurrentChanges) })
+                {
+                    DataGridView grid = tab.Item1;
+                    grid.CurrentCell = grid.Rows[0].Cells[grid.Columns.Cast<DataGridViewColumn>().First(c => c.DataPropertyName == "Name").Index];
+                    grid.BeginEdit(true);
+                    grid.EditingControl.Text = "Renamed";
+                    grid.NotifyCurrentCellDirty(true);
+                    tab.Item2();
+                    Assert.Equal("Renamed", ((DataRowView)grid.Rows[0].DataBoundItem).Row["Name"]);
+                }
+            }
+        }
+
+        [Fact]
         public void AnActiveBranchNeedsANameButAnInactiveOneDoesNot()
         {
             DataSet ds = TrackPointData();
