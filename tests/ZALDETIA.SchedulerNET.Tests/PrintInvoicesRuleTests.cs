@@ -74,6 +74,25 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(new[] { "bills@example.com", "555-0101" }, invoices.Items.Cast<ListViewItem>().Select(i => i.SubItems[1].Text));
             }
         }
+
+        [Fact]
+        public void AnInvoiceWithNoAddressCannotBeTickedForSending()
+        {
+            RecordingDataAccess config = RecordingDataAccess.Configured("");
+            InvoiceSearch data = new InvoiceSearch();
+            data.Initialize("", "", "", Guid.Empty, config.SchedulerConfiguration, null, "");
+            data.Invoices.Add(new InvoiceInfo { InvoiceNumber = "1001", InvoiceMethod = (int)TormeVex.FaxEmailMethods.Email, Email = "", Fax = "" });
+
+            using (formPrintInvoices form = new formPrintInvoices(null, null, null, true))
+            {
+                form.Initialize(data);
+                ListView invoices = (ListView)form.Controls.Find("lvInvoices", true)[0];
+                invoices.Items[0].Checked = true;
+
+                Assert.False(invoices.Items[0].Checked);
+                Assert.Empty(invoices.CheckedItems);
+            }
+        }
     
         private class NoSubreports : RecordingDataAccess
         {

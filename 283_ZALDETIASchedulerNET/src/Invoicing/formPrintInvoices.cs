@@ -453,6 +453,8 @@ namespace ZALDETIA.SchedulerNET.Invoicing
             this.lvInvoices.View = System.Windows.Forms.View.Details;
             this.lvInvoices.ColumnClick += new System.Windows.Forms.ColumnClickEventHandler(this.lvInvoices_ColumnClick);
             this.lvInvoices.ItemCheck += new System.Windows.Forms.ItemCheckEventHandler(this.lvInvoices_ItemCheck);
+            // Mono ignores the NewValue lvInvoices_ItemCheck sets: a check that handler refuses is taken back here.
+            this.lvInvoices.ItemChecked += (s, e) => { ItemCheckEventArgs a = new ItemCheckEventArgs(e.Item.Index, e.Item.Checked ? CheckState.Checked : CheckState.Unchecked, CheckState.Unchecked); lvInvoices_ItemCheck(s, a); if (a.NewValue == CheckState.Unchecked) e.Item.Checked = false; };
             // 
             // chInvoiceNumber
             // 
