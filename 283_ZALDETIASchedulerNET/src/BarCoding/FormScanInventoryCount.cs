@@ -624,7 +624,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 
         private void tsbtnConfirmCount_Click(object sender, EventArgs e)
         {
-            if (dgvParts != null && !this.ValidateChildren())
+            if (dgvParts != null && (!this.ValidateChildren() || !dgvParts.EndEdit()))
             {
                 return;
             }
