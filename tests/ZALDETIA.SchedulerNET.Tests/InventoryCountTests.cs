@@ -1,6 +1,10 @@
 using System;
 using System.Data;
+using System.Linq;
+using System.Windows.Forms;
 using InventoryCountUI;
+using ZALDETIA.InventoryManager;
+using ZALDETIA.SchedulerNET.BarCoding;
 using Xunit;
 
 namespace ZALDETIA.SchedulerNET.Tests
@@ -46,6 +50,85 @@ namespace ZALDETIA.SchedulerNET.Tests
             row["InventoryCountVarianceReasonID"] = 3;
             bool skip2 = false, noCount2 = false, exceeds2 = false;
             Assert.False(InventoryCountHelper.IsPartAProblemPart(row, ref skip2, ref noCount2, ref exceeds2));
+        }
+
+        private class ScanCounts : RecordingDataAccess
+        {
+            public object[] Saved;
+
+            public override DataTable GetBranchesWithLocationType(LocationType Type)
+            {
+                DataTable branches = new DataTable();
+                branches.Columns.Add("BranchID", typeof(int));
+                branches.Columns.Add("Name");
+                return branches;
+            }
+
+            public override DataTable GetInventoryCounts(bool IncludeClosed, bool IncludeConfirmed)
+            {
+                DataTable counts = new DataTable();
+                counts.Columns.Add("InventoryCountID", typeof(int));
+                counts.Columns.Add("Name");
+                counts.Rows.Add(7, "Spring count");
+                return counts;
+            }
+
+            public override void SaveInventoryCountPartsEntriesFromScan(DataTable Parts, int InventoryCountID)
+            {
+                Saved = Parts.Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Deleted).Select(r => r["PartCount"]).ToArray();
+            }
+        }
+
+        private static ToolStrip ScannedParts(FormScanInventoryCount form, object firstCount)
+        {
+            form.Show();
+            DataGridView grid = (DataGridView)form.Controls.Find("dgvParts", true).Single();
+            DataTable parts = new DataTable();
+            foreach (string column in new[] { "PartCode", "LocationDisplayText", "InventoryCountPartID", "DisplayUnitOfMeasureID" })
+                parts.Columns.Add(column);
+            parts.Columns.Add("PartCount", typeof(decimal));
+            parts.Rows.Add("DOOR-1", "Main", "1", DBNull.Value, firstCount);
+            parts.Rows.Add("DOOR-2", "Main", "2", DBNull.Value, 5m);
+            parts.AcceptChanges();
+            grid.DataSource = parts;
+            grid.ClearSelection();
+            grid.Rows[0].Selected = true;
+            return (ToolStrip)form.Controls.Find("tsParts", true).Single();
+        }
+
+        [Fact]
+        public void AScannedCountRemovedFromTheListIsNotSavedWithTheConfirmedCounts()
+        {
+            ScanCounts data = new ScanCounts();
+            data.Initialize("", "", "", Guid.Empty, RecordingDataAccess.Configured("").SchedulerConfiguration, null, "");
+            using (FormScanInventoryCount form = new FormScanInventoryCount(data, null))
+            {
+                ToolStrip tools = ScannedParts(form, 3m);
+
+                tools.Items["tsbtnRemoveCount"].PerformClick();
+                tools.Items["tsbtnConfirmCount"].PerformClick();
+
+                Assert.Equal(new object[] { 5m }, data.Saved);
+            }
+        }
+
+        [Fact]
+        public void ACountStillBeingTypedIsSavedByTheToolbarsConfirm()
+        {
+            ScanCounts data = new ScanCounts();
+            data.Initialize("", "", "", Guid.Empty, RecordingDataAccess.Configured("").SchedulerConfiguration, null, "");
+            using (FormScanInventoryCount form = new FormScanInventoryCount(data, null))
+            {
+                ToolStrip tools = ScannedParts(form, DBNull.Value);
+                DataGridView grid = (DataGridView)form.Controls.Find("dgvParts", true).Single();
+                grid.CurrentCell = grid.Rows[0].Cells["colCount"];
+                grid.BeginEdit(true);
+                grid.EditingControl.Text = "4";
+                grid.NotifyCurrentCellDirty(true);
+
+                Assert.Null(MessageBoxCloser.Run(() => tools.Items["tsbtnConfirmCount"].PerformClick()));
+                Assert.Equal(new object[] { 4m, 5m }, data.Saved);
+            }
         }
     }
 }

@@ -617,7 +617,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
         {
             if (dgvParts.SelectedRows != null && dgvParts.SelectedRows.Count > 0)
             {
-                dgvParts.Rows.Remove(dgvParts.SelectedRows[0]);
+                ((DataRowView)dgvParts.SelectedRows[0].DataBoundItem).Delete();
             }
             scanStatusControl1.Focus();
         }
