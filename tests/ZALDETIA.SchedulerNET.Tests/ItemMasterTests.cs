@@ -93,6 +93,42 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal("T2", data.CountSaves[3].Item2["@TagNumber"]);
         }
 
+        private class CountWindowData : RecordingDataAccess
+        {
+            public override DataTable GetInventoryCountVarianceReasons(bool ActiveOnly)
+            {
+                return Table("InventoryCountVarianceReasonID:Int32,Reason:String", 1, "Damaged");
+            }
+        }
+
+        [Fact]
+        public void APartRemovedInTheCountWindowIsDeletedByItsAccept()
+        {
+            CountWindowData data = new CountWindowData();
+            data.Initialize("", "", "", Guid.Empty, RecordingDataAccess.Configured("").SchedulerConfiguration, null, "");
+            data.InventoryCounts = Table("InventoryCountID:Int32,Name:String,StartDate:DateTime,EndDate:DateTime,Closed:Boolean,ExceedsTolerance:Boolean,HasUncountedParts:Boolean",
+                1, "Running", DateTime.Today, DateTime.Today, false, false, false);
+            data.CountParts = Table("InventoryCountPartID:Int32,ItemMasterID:Int32,BranchID:Int32,PartCount:Decimal,UsesTags:Boolean,DisplayUnitOfMeasureID:Int32,OnHandQuantity:Double,"
+                + "ActualTolerance:Decimal,MinTolerance:Decimal,MaxTolerance:Decimal,CountMinTolerance:Decimal,CountMaxTolerance:Decimal", 6, 8, 2, 3m, false, 12, 3.0, DBNull.Value, 0m, 0m, 0m, 0m);
+            data.CountParts.AcceptChanges();
+            data.CountTags = Table("ID:Int32,BranchID:Int32,SubLocationID:Int32,InventoryCountPartID:Int32,Code:String,TagCount:Decimal,DisplayUnitOfMeasureID:Int32,TagNumber:String,TagNotes:String");
+            data.CountTags.Rows.Clear();
+            data.Units = Table("UnitID:Int32,ConversionFactor:Decimal", 12, 12m);
+
+            using (FormInventoryCount form = new FormInventoryCount())
+            {
+                form.Initialize(data, null, data.InventoryCounts.Rows[0]);
+                form.Show();
+                DataGridView parts = Find<DataGridView>(form, "dgvParts");
+                parts.ClearSelection();
+                parts.Rows[0].Cells[0].Selected = true;
+                form.GetType().GetMethod("tsbRemove_Click", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(form, new object[] { form, EventArgs.Empty });
+                MessageBoxCloser.Answer(() => Find<Button>(form, "btnAccept").PerformClick(), dialog => DialogResult.Yes);
+            }
+
+            Assert.Contains(data.CountSaves, c => c.Item1 == "DeleteInventoryCountPart" && Equals(c.Item2["@InventoryCountPartID"], 6));
+        }
+
         [Fact]
         public void ATaggedPartLeftWithoutTagsIsDeletedByTheCountsSave()
         {

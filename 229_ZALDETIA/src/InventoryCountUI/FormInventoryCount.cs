@@ -884,7 +884,7 @@ namespace InventoryCountUI
 
                     // Only remove it from the grid and the datatable here.
                     // The deleted rows are saved after the user presses accept.
-                    dgvParts.Rows.RemoveAt(index);
+                    dr.Delete();
                 }
             }
         }
