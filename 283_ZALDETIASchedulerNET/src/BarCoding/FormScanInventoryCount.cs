@@ -617,14 +617,14 @@ namespace ZALDETIA.SchedulerNET.BarCoding
         {
             if (dgvParts.SelectedRows != null && dgvParts.SelectedRows.Count > 0)
             {
-                dgvParts.Rows.Remove(dgvParts.SelectedRows[0]);
+                ((DataRowView)dgvParts.SelectedRows[0].DataBoundItem).Delete();
             }
             scanStatusControl1.Focus();
         }
 
         private void tsbtnConfirmCount_Click(object sender, EventArgs e)
         {
-            if (dgvParts != null && !this.ValidateChildren())
+            if (dgvParts != null && (!this.ValidateChildren() || !dgvParts.EndEdit()))
             {
                 return;
             }
