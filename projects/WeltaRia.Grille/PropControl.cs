@@ -7,7 +7,7 @@ namespace ZALDETIA.Controls.PropControl
 {
     /// <summary>
     /// A list of named values under category headings: a list value is picked from a drop-down,
-    /// another is typed (Enter or leaving the box commits it). Each change raises PropertyChanged.
+    /// another is typed (Enter or leaving the box commits it; Enter goes on to the next row when GoToNextControlOnEnter). Each change raises PropertyChanged.
     /// Rows are added with AddCategory/AddCategoryAttribute and shown as they are added; UpdateMe redraws them.
     /// </summary>
     public class PropControl : UserControl
@@ -174,9 +174,29 @@ namespace ZALDETIA.Controls.PropControl
         private TextBox TextEditor(PropAttributeItem item)
         {
             TextBox text = new TextBox { Text = item.Value };
-            text.KeyDown += (sender, e) => { if (e.KeyCode == Keys.Enter && text.Text != item.Value) Commit(item, text.Text); };
+            text.KeyDown += (sender, e) =>
+            {
+                if (e.KeyCode != Keys.Enter)
+                    return;
+                int row = Editors().IndexOf(text);
+                if (text.Text != item.Value)
+                    Commit(item, text.Text);
+                // The rows may be redrawn by the change: the next row is taken from those that stand now.
+                List<Control> editors = Editors();
+                if (GoToNextControlOnEnter && row + 1 < editors.Count)
+                    editors[row + 1].Select();
+            };
             text.Leave += delegate { if (text.Text != item.Value) Commit(item, text.Text); };
             return text;
+        }
+
+        private List<Control> Editors()
+        {
+            List<Control> editors = new List<Control>();
+            foreach (Control control in Controls)
+                if (control.Tag is PropAttributeItem)
+                    editors.Add(control);
+            return editors;
         }
 
         private void Commit(PropAttributeItem item, string value)

@@ -144,6 +144,31 @@ namespace WeltaRia.Grille.Tests
         }
 
         [Fact]
+        public void EnterOnAQuestionGoesOnToTheNextQuestion()
+        {
+            TestWindow window = Window();
+            GrilleWizardQuestionControlB control = new GrilleWizardQuestionControlB();
+            control.PropertyChanged += () => { };
+            control.Initialize(new Step(window, window.glass[1]));
+            control.Update();
+            PropControl props = control.Controls.OfType<PropControl>().Single();
+            Pick(props, "Grille Type", "Colonial");
+            using (Form form = new Form())
+            {
+                form.Controls.Add(control);
+                form.Show();
+                TextBox width = (TextBox)Editor(props, "Bar Width");
+                width.Select();
+                width.Text = "2";
+                typeof(Control).GetMethod("OnKeyDown", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(width, new object[] { new KeyEventArgs(Keys.Enter) });
+                Application.DoEvents();
+
+                Assert.Equal(2f, ((TestApp)window.AllGrilleApps[0]).Questions[0].CurrentFloatValue);
+                Assert.Same(Editor(props, "Profile"), props.ActiveControl);
+            }
+        }
+
+        [Fact]
         public void WizardStepsThroughThePanesAndFinishesOrCancels()
         {
             TestWindow window = Window();
