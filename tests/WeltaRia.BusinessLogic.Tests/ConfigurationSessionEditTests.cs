@@ -134,6 +134,40 @@ namespace WeltaRia.BusinessLogic.Tests
         }
     
 
+        /// <summary>A conflict notification (an answer a rule changed while another was answered) leaves the session's messages when a breakout change refreshes the questions (LimitationList.Remove(object) called itself).</summary>
+        [Fact]
+        public void AConflictNotificationLeavesTheMessagesWhenTheQuestionsAreRefreshed()
+        {
+            var session = EditLineOfOneWindow();
+            Func<string, Question> question = name => new Question { BackendName = name, DisplayName = name, QuestionID = Guid.NewGuid(), QuestionType = QuestionTypes.Answer };
+            var glass = question("Glass");
+            var grid = question("Grid");
+            foreach (var answer in new[] { "Clear", "Tinted" })
+                glass.Answers.Add(new Answer { ID = Guid.NewGuid(), BackendName = answer, DisplayName = answer });
+            foreach (var answer in new[] { "None", "Colonial" })
+                grid.Answers.Add(new Answer { ID = Guid.NewGuid(), BackendName = answer, DisplayName = answer });
+            glass.CurrentAnswer = glass.Answers[0];
+            grid.CurrentAnswer = grid.Answers[0];
+            var group = new QuestionGroup { BackendName = "Unit" };
+            group.Questions.AddRange(new[] { glass, grid });
+            session.WindowGroup.WindowSets[0].Windows[0].QuestionGroups.Add(group);
+            // 016 calls the configurator with no web context, one that shows conflict notifications.
+            session.WindowGroup.WebContext = WebConfiguratorContext.None;
+            var gridInfo = new QuestionInformation { Question = grid, QuestionClass = QuestionClass.WindowQuestion };
+            var allMessages = typeof(ConfigurationSession).GetProperty("AllMessages", BindingFlags.NonPublic | BindingFlags.Instance);
+
+            Assert.Null(session.ApplyMultichoiceAnswer(gridInfo, new AnswerTag(grid.Answers[1]), false));
+            glass.CurrentAnswer = glass.Answers[1];
+            Assert.Null(session.ApplyMultichoiceAnswer(gridInfo, new AnswerTag(grid.Answers[0]), false));
+            var notification = Assert.Single(session.ConflictNotificationMessages);
+            Assert.Contains(notification, (LimitationList)allMessages.GetValue(session));
+
+            session.SetQuestionBreakoutMode(gridInfo, true, false);
+
+            Assert.Empty(session.ConflictNotificationMessages);
+            Assert.DoesNotContain(notification, (LimitationList)allMessages.GetValue(session));
+        }
+
         /// <summary>A restored session replays its steps; a quantity set past its hidden field (as build-more sets it) is set again (replay checked the field's visibility).</summary>
         [Fact]
         public void ARestoredSessionReplaysTheQuantitySet()
