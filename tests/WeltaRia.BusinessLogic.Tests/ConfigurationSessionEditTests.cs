@@ -88,6 +88,13 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Single(session.WindowGroup.mullWindowGroups);
         }
 
+        /// <summary>The session's line number is the edited line's number (the line's NumberForDisplay was set by nothing, so every line read 0).</summary>
+        [Fact]
+        public void AnEditedLineKeepsItsNumber()
+        {
+            Assert.Equal(10, EditLineOfOneWindow().LineNumber);
+        }
+
         /// <summary>An edited line counts as booked by its item's order date, not its product group's start order date (which took every mulling action from a dated product's line); the line's serialization carries the date and its special order status, and a plain line has none.</summary>
         [Fact]
         public void AnEditedLineIsBookedByItsOrderDateAndHasOnlyItsOwnSpecialOrderStatus()

@@ -100,7 +100,14 @@ namespace TormeVex.Quotation
         public string SKUIdentifier { get; set; }
         public string OldSKUIdentifier { get; set; }
 
-        public int NumberForDisplay { get; set; }
+        private int? numberForDisplay;
+
+        /// <summary>The line's number as shown (the configurator's line number, the cancellation fee's text, the history's "LineNumber"): its <see cref="Number"/>, unless set.</summary>
+        public int NumberForDisplay
+        {
+            get { return numberForDisplay ?? Number; }
+            set { numberForDisplay = value; }
+        }
         public string OriginalUnitConfigurationHashCode { get; set; }
 
         public int PKVersionNumber { get; set; }
