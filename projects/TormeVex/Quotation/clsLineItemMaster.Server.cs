@@ -100,13 +100,11 @@ namespace TormeVex.Quotation
         public string SKUIdentifier { get; set; }
         public string OldSKUIdentifier { get; set; }
 
-        private int? numberForDisplay;
-
-        /// <summary>The line's number as shown (the configurator's line number, the cancellation fee's text, the history's "LineNumber"): its <see cref="Number"/>, unless set.</summary>
+        /// <summary>The line's number as shown (the configurator's line number, the cancellation fee's text, the history's "LineNumber"): its <see cref="Number"/>.</summary>
         public int NumberForDisplay
         {
-            get { return numberForDisplay ?? Number; }
-            set { numberForDisplay = value; }
+            get { return Number; }
+            set { Number = value; }
         }
         public string OriginalUnitConfigurationHashCode { get; set; }
 
