@@ -128,7 +128,7 @@ namespace ZALDETIA.RemoteDataAccessSQL.Tests
         [Fact]
         public void ChangedMasterRecordsEachChangedUnitAttribute()
         {
-            clsLineItemMaster master = new clsLineItemMaster { LineItemMasterID = Guid.NewGuid(), NumberForDisplay = 1 };
+            clsLineItemMaster master = new clsLineItemMaster { LineItemMasterID = Guid.NewGuid() };
             clsLineItem line = new clsLineItem { LineItemID = Guid.NewGuid(), Number = 1 };
             line.ExtraFields[0] = "White";
             master.LineItems.Add(line);
