@@ -100,7 +100,12 @@ namespace TormeVex.Quotation
         public string SKUIdentifier { get; set; }
         public string OldSKUIdentifier { get; set; }
 
-        public int NumberForDisplay { get; set; }
+        /// <summary>The line's number as shown (the configurator's line number, the cancellation fee's text, the history's "LineNumber"): its <see cref="Number"/>.</summary>
+        public int NumberForDisplay
+        {
+            get { return Number; }
+            set { Number = value; }
+        }
         public string OriginalUnitConfigurationHashCode { get; set; }
 
         public int PKVersionNumber { get; set; }
