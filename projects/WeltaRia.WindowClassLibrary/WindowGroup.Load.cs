@@ -73,8 +73,8 @@ namespace WeltaRia
             if (NewLineItemIDs)
                 ID = Guid.NewGuid();
             CalcMullWindowGroups(false);
-            // The mulled groups as saved (windowgroupings, where the save wrote them): each one's ID and wrapping
-            // answers, on the group now made of the same windows.
+            // The mulled groups as saved (windowgroupings, where the save wrote them): each one's ID, its common's
+            // group name and wrapping answers, on the group now made of the same windows.
             if (root["windowgroupings"] != null)
                 mullWindowGroups.RemoveAll(g => !Items(root, "windowgroupings", "windowgrouping").Cast<XmlNode>().Any(node => g.Windows.Count > 0 && g.Windows[0].ID == FirstWindowID(node)));
             foreach (XmlNode node in Items(root, "windowgroupings", "windowgrouping"))
@@ -84,6 +84,8 @@ namespace WeltaRia
                     continue;
                 // With NewLineItemIDs (a copy) the unit keeps its new ID: the saved one is its source's line item ID.
                 unit.ID = NewLineItemIDs ? unit.ID : Id(node, "id", unit.ID);
+                if (unit.CommonDLL != null)
+                    unit.CommonDLL.GroupName = Text(node, "groupname") ?? unit.CommonDLL.GroupName;
                 foreach (XmlNode groupNode in Items(node, "questiongroups", "questiongroup"))
                 {
                     QuestionGroup group = unit.WrappingDLL?.QuestionGroups.Find(g => g.ID == Id(groupNode, "id", Guid.Empty));

@@ -245,9 +245,9 @@ namespace ZALDETIA.CallOldParadigm.Tests
             }
         }
 
-        /// <summary>A copied line run through its configurator (016's UpdateLIMForCopy, as a quote's copy updates its lines) keeps the copy's own line item IDs, not its source's.</summary>
+        /// <summary>A copied line run through its configurator (016's UpdateLIMForCopy, as a quote's copy updates its lines) keeps the copy's own line item IDs, not its source's, and its unit's saved group name.</summary>
         [Fact]
-        public void ACopiedLineUpdatedForTheCopyKeepsNewLineItemIDs()
+        public void ACopiedLineUpdatedForTheCopyKeepsNewLineItemIDsAndItsUnitsGroupName()
         {
             string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(folder);
@@ -259,10 +259,14 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
                 Guid source = parameters.LineItemMaster.LineItems[0].LineItemID;
                 WeltaRia.CallConfiguratorCopyParams copy = new WeltaRia.CallConfiguratorCopyParams { LineItemMaster = parameters.LineItemMaster.SmartClone(2) };
+                // The unit's group name, as 112's save writes it after the unit's wrap ID.
+                copy.LineItemMaster.UnitConfiguration = System.Text.RegularExpressions.Regex.Replace(copy.LineItemMaster.UnitConfiguration,
+                    "(<windowgrouping>.*?<wrapid [^>]*/>)", "$1<groupname Value=\"Casements\" />", System.Text.RegularExpressions.RegexOptions.Singleline);
 
                 Assert.True(callConfigurator.UpdateLIMForCopy(copy), copy.ErrorMessage);
                 Assert.Single(copy.LineItemMaster.LineItems);
                 Assert.NotEqual(source, copy.LineItemMaster.LineItems[0].LineItemID);
+                Assert.Contains("<groupname Value=\"Casements\" />", copy.LineItemMaster.UnitConfiguration);
             }
             finally
             {
