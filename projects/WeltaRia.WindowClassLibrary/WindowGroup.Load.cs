@@ -74,7 +74,8 @@ namespace WeltaRia
                 ID = Guid.NewGuid();
             CalcMullWindowGroups(false);
             // The mulled groups as saved (windowgroupings, where the save wrote them): each one's ID, its common's
-            // group name and wrapping answers, on the group now made of the same windows.
+            // group name, product code, descriptions and special order flags, and wrapping answers, on the group now
+            // made of the same windows.
             if (root["windowgroupings"] != null)
                 mullWindowGroups.RemoveAll(g => !Items(root, "windowgroupings", "windowgrouping").Cast<XmlNode>().Any(node => g.Windows.Count > 0 && g.Windows[0].ID == FirstWindowID(node)));
             foreach (XmlNode node in Items(root, "windowgroupings", "windowgrouping"))
@@ -85,7 +86,14 @@ namespace WeltaRia
                 // With NewLineItemIDs (a copy) the unit keeps its new ID: the saved one is its source's line item ID.
                 unit.ID = NewLineItemIDs ? unit.ID : Id(node, "id", unit.ID);
                 if (unit.CommonDLL != null)
+                {
                     unit.CommonDLL.GroupName = Text(node, "groupname") ?? unit.CommonDLL.GroupName;
+                    unit.CommonDLL.ProductCode = Text(node, "productcode") ?? unit.CommonDLL.ProductCode;
+                    unit.CommonDLL.ShortDescription = Text(node, "shortdescription") ?? unit.CommonDLL.ShortDescription;
+                    unit.CommonDLL.LongDescription = Text(node, "longdescription") ?? unit.CommonDLL.LongDescription;
+                    unit.CommonDLL.CustomProcess = Bool(node, "customprocess", unit.CommonDLL.CustomProcess);
+                    unit.CommonDLL.UserSelectedCustomProcess = Bool(node, "userselectedcustomprocess", unit.CommonDLL.UserSelectedCustomProcess);
+                }
                 foreach (XmlNode groupNode in Items(node, "questiongroups", "questiongroup"))
                 {
                     QuestionGroup group = unit.WrappingDLL?.QuestionGroups.Find(g => g.ID == Id(groupNode, "id", Guid.Empty));
