@@ -440,7 +440,7 @@ namespace ZALDETIA.SchedulerNET
                     else
                     {
                         // If it is a new template, it is safe to call row deleted. 
-                        dgvTemplates.Rows.RemoveAt(dgvTemplates.CurrentRow.Index);
+                        ((DataRowView)dgvTemplates.CurrentRow.DataBoundItem).Delete();
                     }
                 }
             }

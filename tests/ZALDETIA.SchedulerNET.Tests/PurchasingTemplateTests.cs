@@ -38,6 +38,30 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void ANewTemplateDeletedBeforeTheSaveIsNotSaved()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            data.DiscountTemplates = new DataTable();
+            foreach (string column in new[] { "VendorDiscountTemplateID:Int32", "Name:String", "Description:String", "DiscountType:Byte", "Amount:Decimal", "RateType:Byte",
+                "PartInstructionForRateType:String", "DiscountOrder:Int32", "EffectiveDate:DateTime", "ExpirationDate:DateTime", "AlwaysApply:Boolean", "CalculateAcrossShipment:Boolean", "IsDeleted:Boolean" })
+                data.DiscountTemplates.Columns.Add(column.Split(':')[0], Type.GetType("System." + column.Split(':')[1]));
+
+            using (FormVendorDiscountTemplates form = new FormVendorDiscountTemplates())
+            {
+                form.Initialize(data, null);
+                form.Show();
+                DataGridView grid = (DataGridView)form.Controls.Find("dgvTemplates", true)[0];
+                System.Reflection.BindingFlags flags = System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance;
+                form.GetType().GetMethod("tsbAdd_Click", flags).Invoke(form, new object[] { form, EventArgs.Empty });
+                grid.CurrentCell = grid.Rows[0].Cells["Name"];
+                form.GetType().GetMethod("tsbDelete_Click", flags).Invoke(form, new object[] { form, EventArgs.Empty });
+
+                Assert.Null(MessageBoxCloser.Run(((Button)form.Controls.Find("btnSave", true)[0]).PerformClick));
+                Assert.Empty(data.Writes);
+            }
+        }
+
+        [Fact]
         public void ALandedCostRangeFilterWhoseMaximumIsBelowItsMinimumIsRefusedEvenWithinOneUnit()
         {
             DataTable filters = new DataTable();
