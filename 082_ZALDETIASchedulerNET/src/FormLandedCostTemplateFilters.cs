@@ -380,10 +380,10 @@ namespace ZALDETIA.SchedulerNET
 		{
 			if (dgvFilters.CurrentRow != null)
 			{
-				// Removing a bound grid row deletes the underlying DataRow. A saved row becomes
+				// Deleting the bound DataRow: a saved row becomes
 				// Deleted, which Update turns into a delete and ValidRow skips. A row added in
 				// this session is dropped outright.
-				dgvFilters.Rows.Remove(dgvFilters.CurrentRow);
+				((DataRowView)dgvFilters.CurrentRow.DataBoundItem).Delete();
 			}
 		}
 

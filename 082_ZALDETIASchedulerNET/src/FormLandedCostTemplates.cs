@@ -530,7 +530,7 @@ namespace ZALDETIA.SchedulerNET
                 m_oDataTable.Rows.Clear();
                 m_oDataAdapter.Fill(m_oDataTable);
                 // The loop walks backwards because removing a row shifts the indices of the rows
-                // after it. Removing a bound grid row deletes its DataRow, and the Update below
+                // after it. Each bound DataRow is deleted, and the Update below
                 // sends those deletes. Templates inserted by Add and never accepted therefore
                 // leave the database.
                 for (int x = dgvTemplates.Rows.Count - 1; x >= 0; x--)
@@ -538,7 +538,7 @@ namespace ZALDETIA.SchedulerNET
                     // A null Verified is treated like false.
                     if (dgvTemplates.Rows[x].Cells["Verified"].Value == System.DBNull.Value || !(bool)dgvTemplates.Rows[x].Cells["Verified"].Value)
                     {
-                        dgvTemplates.Rows.Remove(dgvTemplates.Rows[x]);
+                        ((DataRowView)dgvTemplates.Rows[x].DataBoundItem).Delete();
                     }
                 }
                 foreach (DataRow dr in m_oDataTable.Rows)
