@@ -118,7 +118,7 @@ namespace ZALDETIA.SchedulerNET {
                     }
                     // Just in case they don't enter one but add a blank row, don't save the blank.
                     if (reason.Trim().Length == 0 && row.IsNewRow == false) {
-                        this.dgvReasons.Rows.Remove(row);
+                        ((DataRowView)row.DataBoundItem).Delete();
                     }
                 }
             }
@@ -126,7 +126,7 @@ namespace ZALDETIA.SchedulerNET {
             // re-checks the same index, because the following row moves up into it.
             for (int i = 0; i < this.dgvGroups.Rows.Count; i++) {
                 if (this.dgvGroups.Rows[i].ErrorText != "" && this.dgvGroups.Rows[i].IsNewRow == false) {
-                    this.dgvGroups.Rows.RemoveAt(i);
+                    ((DataRowView)this.dgvGroups.Rows[i].DataBoundItem).Delete();
                     i--;
                 }
             }
@@ -379,7 +379,7 @@ namespace ZALDETIA.SchedulerNET {
             // i-- re-checks the slot the next row shifts into.
             for (int i = 0; i < this.dgvGroups.Rows.Count; i++) {
                 if (this.dgvGroups.Rows[i].ErrorText != "" && this.dgvGroups.Rows[i].IsNewRow == false) {
-                    this.dgvGroups.Rows.RemoveAt(i);
+                    ((DataRowView)this.dgvGroups.Rows[i].DataBoundItem).Delete();
                     i--;
                 }
             }

@@ -154,7 +154,7 @@ namespace ZALDETIA.SchedulerNET
                     if (strName.Trim().Length == 0 && !dgrWalker.IsNewRow)
                     {                        
                         // Delete any rows that have no Name. 
-                        this.dgvCodes.Rows.Remove(dgrWalker);
+                        ((DataRowView)dgrWalker.DataBoundItem).Delete();
                     }
                 }
             }
@@ -166,7 +166,7 @@ namespace ZALDETIA.SchedulerNET
                 // Walk all the rows and delete any row that has error text and isn't a new row. 
                 if (this.dgvGroups.Rows[i].ErrorText != "" && !this.dgvGroups.Rows[i].IsNewRow)
                 {
-                    this.dgvGroups.Rows.RemoveAt(i);
+                    ((DataRowView)this.dgvGroups.Rows[i].DataBoundItem).Delete();
                     i--;
                 }
             }
@@ -482,7 +482,7 @@ namespace ZALDETIA.SchedulerNET
                 // Walk all the rows and delete any row that has error text and isn't a new row. 
                 if (this.dgvGroups.Rows[i].ErrorText != "" && !this.dgvGroups.Rows[i].IsNewRow)
                 {
-                    this.dgvGroups.Rows.RemoveAt(i);
+                    ((DataRowView)this.dgvGroups.Rows[i].DataBoundItem).Delete();
                     i--;
                 }
             }

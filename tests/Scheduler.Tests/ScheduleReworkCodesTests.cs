@@ -112,6 +112,34 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(new[] { "SaveReworkCode @ReworkID 4 @Name R1 @Description Cracked" }, m_oData.Saves);
             }
         }
+
+        [Fact]
+        public void TheReworkCodeEditorSavesNoMembershipFlaggedAsARepeat()
+        {
+            using (Form editor = (Form)m_oWindow.OpenScreen("Setup/Rework Codes"))
+            {
+                DataGridView groups = Find<DataGridView>(editor, "dgvGroups");
+                ((DataTable)Find<DataGridView>(editor, "dgvCodes").DataSource).DataSet.Tables["ReworkCodeGroupJoin"].Rows.Add(null, 2, 4);
+                groups.Rows[groups.Rows.Count - 1 - (groups.AllowUserToAddRows ? 1 : 0)].ErrorText = "You may add a rework code to each group only once.";
+
+                editor.AcceptButton.PerformClick();
+
+                Assert.Empty(m_oData.Saves);
+            }
+        }
+
+        [Fact]
+        public void TheReworkCodeEditorSavesNoCodeLeftWithoutAName()
+        {
+            using (Form editor = (Form)m_oWindow.OpenScreen("Setup/Rework Codes"))
+            {
+                ((DataTable)Find<DataGridView>(editor, "dgvCodes").DataSource).Rows.Add(null, "", "Chipped");
+
+                editor.AcceptButton.PerformClick();
+
+                Assert.Empty(m_oData.Saves);
+            }
+        }
     }
 }
 
@@ -160,6 +188,22 @@ namespace ZALDETIA.SchedulerNET.Tests
 
                 Assert.Equal(new[] { "SaveBackOrderReason @BackOrderReasonID null @Reason Glass on order @ForSkippedDelivery True",
                     "SaveBackOrderReasonToGroup @BackOrderReasonGroupID 5 @BackOrderReasonID 40" }, data.Saves);
+            }
+        }
+
+        [Fact]
+        public void TheBackOrderReasonEditorSavesNoReasonLeftBlank()
+        {
+            ReasonData data = new ReasonData();
+            data.Initialize("", "", "", Guid.Empty, m_oData.SchedulerConfiguration, m_oData.User, "");
+            using (FormScheduler window = new FormScheduler(new ZALDETIA.ApplicationObject.clsApplicationObject { User = m_oData.User, AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration() }, data, m_oData.SchedulerConfiguration))
+            using (Form editor = (Form)window.OpenScreen("Setup/Back Order Reasons"))
+            {
+                ((DataTable)Find<DataGridView>(editor, "dgvReasons").DataSource).Rows.Add(null, " ", true);
+
+                editor.AcceptButton.PerformClick();
+
+                Assert.Empty(data.Saves);
             }
         }
     }
