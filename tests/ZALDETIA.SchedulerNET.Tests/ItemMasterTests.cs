@@ -93,6 +93,31 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal("T2", data.CountSaves[3].Item2["@TagNumber"]);
         }
 
+        [Fact]
+        public void ACountDeletedFromTheCountsListStaysOffItWhenTheFiltersChange()
+        {
+            RecordingDataAccess data = RecordingDataAccess.Configured("");
+            data.InventoryCounts = Table("InventoryCountID:Int32,Name:String,StartDate:DateTime,EndDate:DateTime,Closed:Boolean,ExceedsTolerance:Boolean,HasUncountedParts:Boolean",
+                1, "Running", DateTime.Today, DateTime.Today, false, false, false);
+            data.InventoryCounts.AcceptChanges();
+
+            using (Form form = new Form())
+            using (ctrlInventoryCounts control = new ctrlInventoryCounts())
+            {
+                form.Controls.Add(control);
+                control.Initialize(data, null);
+                form.Show();
+                DataGridView grid = Find<DataGridView>(control, "dgvCount");
+                grid.Rows[0].Selected = true;
+                MessageBoxCloser.Answer(() => control.GetType().GetMethod("tsbtnDelete_Click", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                    .Invoke(control, new object[] { control, EventArgs.Empty }), dialog => DialogResult.Yes);
+                ((ToolStripButton)control.GetType().GetField("tsbtnShowInactive", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(control)).PerformClick();
+
+                Assert.Contains(data.CountSaves, c => c.Item1 == "DeleteInventoryCount");
+                Assert.Equal(0, grid.Rows.Count);
+            }
+        }
+
         private class CountWindowData : RecordingDataAccess
         {
             public override DataTable GetInventoryCountVarianceReasons(bool ActiveOnly)

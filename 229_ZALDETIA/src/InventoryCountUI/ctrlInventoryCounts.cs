@@ -133,8 +133,8 @@ namespace InventoryCountUI
 					if( res == DialogResult.Yes )
 					{
 						int nCountID = (int)dv.Row["InventoryCountID"];
-						// The grid row is removed before the database delete.
-						this.dgvCount.Rows.Remove( this.dgvCount.SelectedRows[0] );
+						// The count's row is deleted before the database delete.
+						dv.Delete();
 						this.m_oDataAccess.DeleteInventoryCount( nCountID );
 					}
 				}
