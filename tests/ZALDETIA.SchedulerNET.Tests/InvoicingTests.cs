@@ -366,5 +366,33 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Contains("(1001)", pdf);
             Assert.Contains("(Bay window)", pdf);
         }
+
+        /// <summary>The pay terms rows carry the table's columns (PayTermsID, PayTermsCode, Abbrev, DiscountPct), as 173 and 284/285 read them.</summary>
+        private class PayTermsRows : RecordingDataAccess
+        {
+            public static readonly Guid Net30 = Guid.NewGuid();
+
+            protected override System.Data.DataTable Query(string procedure, params object[] parameters)
+            {
+                System.Data.DataTable terms = new System.Data.DataTable();
+                foreach (string column in new[] { "PayTermsID", "PayTermsCode", "Terms", "Abbrev", "DiscountPct", "DiscountDay", "InvoiceDay", "Notes" })
+                    terms.Columns.Add(column, column == "PayTermsID" ? typeof(Guid) : typeof(object));
+                terms.Rows.Add(Net30, "NET30", "Net 30 days", "N30", 2.0, 10, 30, "");
+                return terms;
+            }
+        }
+
+        [Fact]
+        public void ChangePayTermsKeepsTheInvoicesTermsOnOK()
+        {
+            using (formChangePayTerms form = new formChangePayTerms())
+            {
+                form.Initialize(new PayTermsRows(), null, "NET30");
+                Assert.Equal("2", Field<Label>(form, "lblDiscountPercent").Text);
+                form.GetType().GetMethod("btnOK_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { form, EventArgs.Empty });
+                Assert.Equal("NET30", form.PayTermsCode);
+                Assert.Equal("Net 30 days", form.Terms);
+            }
+        }
     }
 }

@@ -14,6 +14,12 @@ namespace ZALDETIA.SchedulerNET.Invoicing
         public int InvoiceDay { get; set; }
         public string Notes { get; set; } = string.Empty;
 
+        // The pay terms table's columns (as 173 and 284/285 read them) that FillObject fills by name.
+        public Guid PayTermsID { set => ID = value; }
+        public string PayTermsCode { set => Code = value; }
+        public string Abbrev { set => Abbreviation = value; }
+        public double DiscountPct { set => DiscountPercent = value; }
+
         public override string ToString()
         {
             return Code;
