@@ -66,7 +66,11 @@ namespace WeltaRia.BusinessLogic
                     QuestionDisplayName = question.QuestionDisplayName,
                     QuestionGroupDisplayName = question.ObjectName,
                     AnswerDisplayName = difference.After?.AnswerDisplayName ?? difference.After?.Value,
-                    PreviousAnswerDisplayName = difference.Before?.AnswerDisplayName ?? difference.Before?.Value
+                    PreviousAnswerDisplayName = difference.Before?.AnswerDisplayName ?? difference.Before?.Value,
+                    AnswerID = difference.After?.AnswerID,
+                    PreviousAnswerID = difference.Before?.AnswerID,
+                    QuestionType = (int)question.QuestionType,
+                    WindowSetID = question.WindowSetID
                 });
             }
             return errors;

@@ -16,6 +16,11 @@ namespace WeltaRia
         /// <summary>The chosen answer's back-end name; null when none is chosen.</summary>
         public string AnswerName { get; set; }
         public string AnswerDisplayName { get; set; }
+        /// <summary>The chosen answer's ID; null when none is chosen.</summary>
+        public Guid? AnswerID { get; set; }
+        public QuestionTypes QuestionType { get; set; }
+        /// <summary>The window set's ID; empty for a group's question.</summary>
+        public Guid WindowSetID { get; set; }
         /// <summary>A typed answer, or the number answered.</summary>
         public string Value { get; set; }
         public bool Visible { get; set; }

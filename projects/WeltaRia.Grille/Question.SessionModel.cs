@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.Globalization;
 
@@ -35,6 +36,9 @@ namespace WeltaRia
                 QuestionDisplayName = DisplayName,
                 AnswerName = CurrentAnswer == null ? null : CurrentAnswer.BackendName,
                 AnswerDisplayName = CurrentAnswer == null ? null : CurrentAnswer.DisplayName,
+                AnswerID = CurrentAnswer == null ? (Guid?)null : CurrentAnswer.ID,
+                QuestionType = QuestionType,
+                WindowSetID = windowset != null ? windowset.ID : Guid.Empty,
                 Value = string.IsNullOrEmpty(CurrentStringValue) ? CurrentFloatValue.ToString(CultureInfo.InvariantCulture) : CurrentStringValue,
                 Visible = Visible,
             });

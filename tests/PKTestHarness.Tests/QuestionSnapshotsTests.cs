@@ -30,7 +30,11 @@ namespace PKTestHarness.Tests
             Clipboard.SetText(snapshots);
             Assert.Equal(new[] { "No differences were reported." }, m_oLine.Click("mnuQuestionSnapshotsCompareClipboard"));
             Clipboard.SetText(snapshots.Replace(">WHITE<", ">BLACK<"));
-            Assert.Contains("<ChangeType>Changed</ChangeType>", m_oLine.Click("mnuQuestionSnapshotsCompareClipboard").Single());
+            string changes = m_oLine.Click("mnuQuestionSnapshotsCompareClipboard").Single();
+            Assert.Contains("<ChangeType>Changed</ChangeType>", changes);
+            Assert.Contains("<PreviousAnswerID>", changes);
+            Assert.Contains("<AnswerID>", changes);
+            Assert.Contains("<WindowSetID>", changes);
         }
     }
 }
