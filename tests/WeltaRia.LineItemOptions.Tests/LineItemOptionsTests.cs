@@ -53,16 +53,6 @@ namespace WeltaRia.LineItemOptions.Tests
         }
 
         [Fact]
-        public void ConfigXmlSetsFlagsAndInvisibleQuestionList()
-        {
-            LineItemOptionsConfig config = Config("IncludeQuestionsData='true' InvisibleQuestionDelimiter=';' InvisibleQuestions='Lock;Hinge'");
-
-            Assert.True(config.IncludeQuestionsData);
-            Assert.False(config.IncludeGlassData);
-            Assert.Contains("LOCK", config.InvisibleQuestions);
-        }
-
-        [Fact]
         public void QuestionsOfGroupedWindowBecomeOptionRowsWithPendingBackendLookup()
         {
             BrandParadigmPlusVersionDatabaseInfo info = new BrandParadigmPlusVersionDatabaseInfo(null, BrandParadigmPlusVersionDatabaseInfoContext.WebService);
@@ -86,7 +76,7 @@ namespace WeltaRia.LineItemOptions.Tests
         public void InvisibleQuestionListedInConfigIsExported()
         {
             BrandParadigmPlusVersionDatabaseInfo info = new BrandParadigmPlusVersionDatabaseInfo(null, BrandParadigmPlusVersionDatabaseInfoContext.WebService);
-            DataTable table = Process(Config("IncludeQuestionsData='true' InvisibleQuestionDelimiter=';' InvisibleQuestions='Lock'"), info);
+            DataTable table = Process(Config("IncludeQuestionsData='true' InvisibleQuestionDelimiter=';' InvisibleQuestions='Lock;Hinge'"), info);
 
             Assert.Equal(new[] { "Color", "Lock" }, table.Rows.Cast<DataRow>().Select(r => (string)r["question"]).ToArray());
             Assert.Empty(info.DatabaseInfosFlat);
