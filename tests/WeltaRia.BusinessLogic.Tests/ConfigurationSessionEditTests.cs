@@ -78,6 +78,7 @@ namespace WeltaRia.BusinessLogic.Tests
             return new ConfigurationSession(EditParameters(), ConfigurationSessionContexts.EditLine);
         }
 
+        /// <summary>The session's line number is the edited line's number (the line's NumberForDisplay was set by nothing, so every line read 0).</summary>
         [Fact]
         public void AnEditedLineOpensOnItsUnitsInDECMode()
         {
@@ -86,13 +87,7 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Equal(CurrentConfiguratorState.DEC, session.CurrentConfiguratorState);
             Assert.Equal("Single", session.WindowSetName);
             Assert.Single(session.WindowGroup.mullWindowGroups);
-        }
-
-        /// <summary>The session's line number is the edited line's number (the line's NumberForDisplay was set by nothing, so every line read 0).</summary>
-        [Fact]
-        public void AnEditedLineKeepsItsNumber()
-        {
-            Assert.Equal(10, EditLineOfOneWindow().LineNumber);
+            Assert.Equal(10, session.LineNumber);
         }
 
         /// <summary>An edited line counts as booked by its item's order date, not its product group's start order date (which took every mulling action from a dated product's line); the line's serialization carries the date and its special order status, and a plain line has none.</summary>
@@ -201,6 +196,7 @@ namespace WeltaRia.BusinessLogic.Tests
             }
             Assert.False(session.TrySetQuantity(2, true, out _, false));
             Assert.True(session.TrySetQuantity(2, true, out _, true));
+            session.WindowGroup.mullWindowGroups[0].CommonDLL.BasePrice = 200;
 
             Assert.Null(session.FinishLine(FinishTypes.FinishAndExit));
 
@@ -209,6 +205,9 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Equal(2, line.Quantity);
             Assert.Equal(ConfiguratorReturnCode.Finished, session.Parameters.ReturnCode);
             Assert.True(session.HasEnded);
+            // The line's item is the line's quantity of units (a one-item line takes its quantity from its item, as 293 reads it), its dealer price extended by it.
+            clsLineItem item = Assert.Single(line.LineItems);
+            Assert.Equal(new[] { 2.0, 400.0 }, new[] { item.Quantity, item.DealerExtendedPrice });
         }
     
 
@@ -251,20 +250,6 @@ namespace WeltaRia.BusinessLogic.Tests
                     item.PricingModifiersCustomer.Single().Name, item.Discounts.Single().Name });
             Assert.Contains("Check clearance", item.Limitations);
             Assert.NotNull(item.SerializedDrawingPrimes);
-        }
-
-        /// <summary>The finished line's item is the line's quantity of units (a one-item line takes its quantity from its item, as 293 reads it), its dealer price extended by it.</summary>
-        [Fact]
-        public void AFinishedLinesItemTakesTheLinesQuantityAndItsDealerPriceExtendedByIt()
-        {
-            var session = EditLineOfOneWindow();
-            Assert.True(session.TrySetQuantity(2, true, out _, true));
-            session.WindowGroup.mullWindowGroups[0].CommonDLL.BasePrice = 200;
-
-            Assert.Null(session.FinishLine(FinishTypes.FinishAndExit));
-
-            clsLineItem item = Assert.Single(Assert.Single(session.Parameters.OutputLineItemMasters.Cast<clsLineItemMaster>()).LineItems);
-            Assert.Equal(new[] { 2.0, 400.0 }, new[] { item.Quantity, item.DealerExtendedPrice });
         }
 
         /// <summary>Build more (172's NewQuickProject): the unchanged edited line is finished, then a copy of it for each line asked for, with its quantity and room.</summary>
