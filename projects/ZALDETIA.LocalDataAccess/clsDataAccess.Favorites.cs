@@ -31,11 +31,16 @@ namespace ZALDETIA.LocalDataAccess
         /// <summary>The user's favorites by name, each with its line when loadUnitConfiguration is set (the drawing is kept with the line).</summary>
         public Favorites GetAllUserFavorites(Guid userID, bool loadUnitConfiguration, bool loadUnitDrawing)
         {
+            return ReadFavorites("UserID = @UserID ORDER BY Name", "@UserID", userID, loadUnitConfiguration);
+        }
+
+        private Favorites ReadFavorites(string where, string name, object value, bool loadUnitConfiguration)
+        {
             Favorites favorites = new Favorites();
             lock (m_oLockObject)
             {
                 using (DbConnection connection = GetDBConnection())
-                using (DbCommand command = Command("SELECT * FROM Favorites WHERE UserID = @UserID ORDER BY Name", connection, new object[] { "@UserID", userID }))
+                using (DbCommand command = Command("SELECT * FROM Favorites WHERE " + where, connection, new object[] { name, value }))
                 using (DbDataReader reader = command.ExecuteReader())
                 {
                     while (reader.Read())
@@ -43,7 +48,7 @@ namespace ZALDETIA.LocalDataAccess
                         Favorite favorite = new Favorite
                         {
                             FavoriteID = Convert.ToInt32(reader["FavoriteID"]),
-                            UserID = userID,
+                            UserID = (Guid)reader["UserID"],
                             ClientID = (Guid)reader["ClientID"],
                             BrandID = Convert.ToInt32(reader["BrandID"]),
                             Name = reader["Name"] as string,

@@ -102,5 +102,32 @@ namespace WeltaRia.BusinessLogic.Tests
 
             Assert.Equal("This My Favorite is not valid for the current quote.", session.TryInitiateSessionFromMyFavorite(7));
         }
+
+        /// <summary>On the local store, the favorite the user saved there is found (it was said not to exist); saved with no line, no line can start from it.</summary>
+        [Fact]
+        public void AFavoriteSavedInTheLocalStoreIsFoundByItsID()
+        {
+            string folder = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "favorite" + Guid.NewGuid().ToString("N")) + System.IO.Path.DirectorySeparatorChar;
+            System.IO.Directory.CreateDirectory(folder);
+            try
+            {
+                var local = new ZALDETIA.LocalDataAccess.clsDataAccess(TormeVex.Brands.BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.NewGuid(), null, null);
+                local.SaveFavorite(new Favorite { FavoriteID = 7, UserID = local.UserID, BrandID = 3, Name = "Casement" });
+                var dataAccess = (IAppDataAccess)new BrandThree().GetTransparentProxy();
+                var group = new WindowGroup { DataAccess = dataAccess, ParadigmPlusAppConfig = dataAccess.ParadigmPlusAppConfig };
+                var app = new ZALDETIA.ApplicationObject.clsApplicationObject { AppConfig = new ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration(), DataAccess = local };
+                var configInfo = new ConfigurationSessionParameters(null, null, null, new clsQuotation(), false, false, dataAccess, new MultiBrandDataAccess(dataAccess), "Main",
+                    ManufacturerMeasurementTypes.English, 0.125f, false, false, null, false, 1, false, false, false, false, app, null, null, null,
+                    null, group, null, false, null, false, null, null, null, false, null, null, false);
+                var session = new ConfigurationSession(configInfo, ConfigurationSessionContexts.NewLine);
+
+                Assert.Equal("This My Favorite is not valid for the current quote.", session.TryInitiateSessionFromMyFavorite(7));
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                System.IO.Directory.Delete(folder, true);
+            }
+        }
     }
 }
