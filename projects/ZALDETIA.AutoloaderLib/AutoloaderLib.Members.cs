@@ -128,7 +128,8 @@ namespace ZALDETIA.AutoloaderLib
             using (DbConnection connection = DBFactory.GetConnection(m_eDataProviderType, Connection_String))
             {
                 connection.Open();
-                DbCommand command = DBFactory.GetCommand(m_eDataProviderType, "select " + column + " from Versions where ConfiguratorID = " + DBFactory.GetGuidSyntax(m_eDataProviderType, configuratorID) + " and PKVersion = @PKVersion", connection);
+                DbCommand command = DBFactory.GetCommand(m_eDataProviderType, "select " + column + " from Versions where ConfiguratorID = @ConfiguratorID and PKVersion = @PKVersion", connection);
+                command.Parameters.Add(DBFactory.GetParameter(m_eDataProviderType, "@ConfiguratorID", configuratorID.ToString()));
                 command.Parameters.Add(DBFactory.GetParameter(m_eDataProviderType, "@PKVersion", pkVersion));
                 return command.ExecuteScalar();
             }
@@ -154,11 +155,13 @@ namespace ZALDETIA.AutoloaderLib
             using (DbConnection connection = DBFactory.GetConnection(m_eDataProviderType, Connection_String))
             {
                 connection.Open();
-                foreach (string sql in new[] { "delete from Versions where ConfiguratorID = " + DBFactory.GetGuidSyntax(m_eDataProviderType, configuratorID) + " and PKVersion = @PKVersion",
+                foreach (string sql in new[] { "delete from Versions where ConfiguratorID = @ConfiguratorID and PKVersion = @PKVersion",
                                                "delete from BrandVersions where ConfiguratorType = @ConfiguratorType and PKVersion = @PKVersion" })
                 {
                     DbCommand command = DBFactory.GetCommand(m_eDataProviderType, sql, connection);
                     command.Parameters.Add(DBFactory.GetParameter(m_eDataProviderType, "@PKVersion", pkVersion));
+                    if (sql.Contains("@ConfiguratorID"))
+                        command.Parameters.Add(DBFactory.GetParameter(m_eDataProviderType, "@ConfiguratorID", configuratorID.ToString()));
                     if (sql.Contains("@ConfiguratorType"))
                         command.Parameters.Add(DBFactory.GetParameter(m_eDataProviderType, "@ConfiguratorType", GetConfiguratorType(configuratorID)));
                     command.ExecuteNonQuery();
