@@ -366,7 +366,7 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         [Fact]
-        public void Run_WithAFileToUpdate_EndsItsOverallProgressFull()
+        public void Run_WithAFileToUpdate_EndsItsOverallProgressFull_AndShowsThePercentageOfItsChunks()
         {
             // The overall bar counts the files, one step each: the one file fills it.
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
@@ -374,14 +374,7 @@ namespace ZALDETIA.Autoloader.Tests
             System.Windows.Forms.ProgressBar overall = StatusControl<System.Windows.Forms.ProgressBar>("pbrTotalFile");
             Assert.Equal(1, overall.Maximum);
             Assert.Equal(1, overall.Value);
-        }
-
-        [Fact]
-        public void Run_WithAFileToUpdate_ShowsThePercentageOfItsChunks()
-        {
             // One chunk downloaded: the nine tenths that clsDownloadInfo gives the chunks.
-            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
-            Run("secret", "new content", true, 1);
             Assert.Equal("90", StatusControl<System.Windows.Forms.Label>("lblPctCompleted").Text);
         }
 
