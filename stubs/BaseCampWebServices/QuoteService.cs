@@ -80,7 +80,7 @@ namespace BaseCampWebServices
                     }
                     break;
                 case "GetBaseCampDealerIntegrationStrayInfo":
-                    // The names the quote holds only as IDs: here its client's, with the client's extra fields.
+                    // The names the quote holds only as IDs: here its client's and its user's, with the client's extra fields.
                     XmlDocument oStrayQuote = Quote(Call.Parameter("input")["QuoteID", SoapCall.NAMESPACE].InnerText);
                     XmlElement oQuoteClient = oStrayQuote == null ? null : Users().SelectMany(u => u.SelectNodes("Client").Cast<XmlElement>())
                         .FirstOrDefault(c => SameGuid(c.GetAttribute("ID"), oStrayQuote.DocumentElement.GetAttribute("ClientID")));
@@ -90,6 +90,8 @@ namespace BaseCampWebServices
                     {
                         XmlElement oOutput = Add(oReply, "output", null);
                         Add(oOutput, "ClientName", oQuoteClient.GetAttribute("Name"));
+                        XmlElement oQuoteUser = User(oStrayQuote.DocumentElement.GetAttribute("UserID"));
+                        Add(oOutput, "UserName", oQuoteUser == null ? string.Empty : oQuoteUser.GetAttribute("Name"));
                         AddList(oOutput, "ClientExtraFields", oQuoteClient.SelectNodes("ExtraField").Cast<XmlElement>().Select(f => f.InnerText));
                     }
                     break;

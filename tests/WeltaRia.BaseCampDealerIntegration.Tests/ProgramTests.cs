@@ -153,6 +153,7 @@ namespace WeltaRia.BaseCampDealerIntegration.Tests
             oStandard.Load(Path.Combine(ProgramFolder, "StandardQuoteSerialization.xml"));
             Assert.Equal(m_gQuote.ToString(), oStandard.SelectSingleNode("/StandardQuote/QuoteID").InnerText);
             Assert.Equal("Harbor Homes", oStandard.SelectSingleNode("/StandardQuote/ClientName").InnerText);
+            Assert.Equal("dealer1", oStandard.SelectSingleNode("/StandardQuote/UserName").InnerText);
             Assert.Equal("Kitchen", oStandard.SelectSingleNode("/StandardQuote/QuoteName").InnerText);
             Assert.Equal(m_gUser.ToString(), oStandard.SelectSingleNode("/StandardQuote/UserID").InnerText);
             Assert.Equal("1900-01-01T12:00:00", oStandard.SelectSingleNode("/StandardQuote/RequestDate").InnerText);
