@@ -1,4 +1,5 @@
 using System;
+using WeltaRia.Data;
 using Xunit;
 using ZALDETIA.User;
 
@@ -6,11 +7,15 @@ namespace ZALDETIA.UserManagement.Tests
 {
     public class UserSerializationTests
     {
-        /// <summary>The user a configurator gets as text (UserObj) works in local mode as the caller's does.</summary>
+        /// <summary>
+        /// The user a configurator gets as text (016's UserObj, read back by 172) works in local mode as the caller's does,
+        /// and keeps its configurator security, whose name/values a brand's data access hands the PK (140: ConfigNameValue of the user's).
+        /// </summary>
         [Fact]
-        public void UserHandedToAConfiguratorKeepsItsLocalMode()
+        public void UserHandedToAConfiguratorKeepsItsLocalModeAndConfiguratorNameValues()
         {
-            clsUser user = new clsUser { UserID = Guid.NewGuid(), Manufacturer = true, LocalMode = true, SecurityXML = "<ZALDETIASecurity><ManageUsers value=\"1\" /></ZALDETIASecurity>" };
+            clsUser user = new clsUser { UserID = Guid.NewGuid(), Manufacturer = true, LocalMode = true, SecurityXML = "<ZALDETIASecurity><ManageUsers value=\"1\" /></ZALDETIASecurity>",
+                ConfiguratorSecurityXML = "<ZALDETIASecurity><ConfiguratorNameValues><ConfiguratorNameValue><Name>ShowCost</Name><Value>1</Value></ConfiguratorNameValue></ConfiguratorNameValues></ZALDETIASecurity>" };
             clsUser copy = new clsUser();
 
             copy.LoadSerialization(user.GetSerialization());
@@ -19,6 +24,7 @@ namespace ZALDETIA.UserManagement.Tests
             Assert.True(copy.Manufacturer);
             Assert.True(copy.LocalMode);
             Assert.True(copy.ValidateSecurity("ManageUsers"));
+            Assert.Equal("1", new ConfigNameValue(copy.ConfiguratorSecurityXML).Values["ShowCost"]);
         }
     }
 }
