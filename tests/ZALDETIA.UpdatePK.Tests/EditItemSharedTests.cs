@@ -103,21 +103,7 @@ namespace ZALDETIA.UpdatePK.Tests
         }
 
         [Fact]
-        public void ChangingALinesQuantity_GivesItsLineItemsTheirShare()
-        {
-            clsLineItemMaster line = Line(1, 2);
-            clsQuotation quote = Quote(line);
-
-            bool changed = Editor("").ChangeQuantityWithMaxCheck(quote, 3, line, null, false, 0, false, false, out EditItemSharedResults results);
-
-            Assert.True(changed);
-            Assert.Equal(3, line.Quantity);
-            Assert.Equal(6, line.LineItems[0].Quantity);
-            Assert.Equal(new[] { line.LineItemMasterID }, results.QuantityChangedLines);
-        }
-
-        [Fact]
-        public void ChangingALinesQuantity_ExtendsItsLineItemsPricesToTheNewQuantity()
+        public void ChangingALinesQuantity_GivesItsLineItemsTheirShareAndExtendsTheirPricesToIt()
         {
             clsLineItemMaster line = Line(1, 2);
             clsLineItem item = line.LineItems[0];
@@ -125,9 +111,14 @@ namespace ZALDETIA.UpdatePK.Tests
             item.DealerExtendedPrice = 400;
             item.CustomerPrice = 150;
             item.CustomerExtendedPrice = 600;
+            clsQuotation quote = Quote(line);
 
-            Editor("").ChangeQuantityWithMaxCheck(Quote(line), 3, line, null, false, 0, false, false, out EditItemSharedResults results);
+            bool changed = Editor("").ChangeQuantityWithMaxCheck(quote, 3, line, null, false, 0, false, false, out EditItemSharedResults results);
 
+            Assert.True(changed);
+            Assert.Equal(3, line.Quantity);
+            Assert.Equal(6, item.Quantity);
+            Assert.Equal(new[] { line.LineItemMasterID }, results.QuantityChangedLines);
             Assert.Equal(new[] { 600.0, 900.0 }, new[] { item.DealerExtendedPrice, item.CustomerExtendedPrice });
         }
 
