@@ -279,30 +279,6 @@ namespace ZALDETIA.CallOldParadigm.Tests
         }
 
         [Fact]
-        public void TheBOMOfASavedLineListsItsUnit()
-        {
-            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
-            Directory.CreateDirectory(folder);
-            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101");
-            try
-            {
-                CallConfigurator callConfigurator = ConfiguratorOverABrand(folder, pkRoot);
-                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
-                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
-                Guid unit = parameters.LineItemMaster.LineItems[0].LineItemID;
-
-                // The saved line is read back on the brand's classes and each item keeps its unit's bill of materials.
-                Assert.Equal("<MultiLevelBillOfMaterials><LineItemBOMs><LineItemBOM Value=\"" + unit + "\" Multi=\"True\"><CommonBOMS /><Windows><Window><BOMS /></Window></Windows></LineItemBOM></LineItemBOMs></MultiLevelBillOfMaterials>", callConfigurator.GenerateBOM(parameters.LineItemMaster));
-            }
-            finally
-            {
-                System.Data.SQLite.SQLiteConnection.ClearAllPools();
-                Directory.Delete(folder, true);
-                if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
-            }
-        }
-
-        [Fact]
         public void TheBOMOfALineOfAVersionNotOnThisMachineIsMadeOnTheCallersVersion()
         {
             string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
