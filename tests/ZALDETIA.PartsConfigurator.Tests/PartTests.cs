@@ -9,25 +9,15 @@ namespace ZALDETIA.PartsConfigurator.Tests
         [Fact]
         public void CutPricedPartScalesUnitPriceByLength()
         {
-            Part part = new Part(0) { AllowsCutLength = true, ListPriceAdder = 5, ListPricePerUnit = 2.5f, CutLength = 12 };
-            part.PricingUnitOfMeasureSource = PartUnitOfMeasureSource.PartCutUnitOfMeasure;
-            Assert.Equal(35f, part.CalculateListPrice());
-            Assert.True(part.StandardListPriceDependsOnCutLength);
-
-            part.PricingUnitOfMeasureSource = PartUnitOfMeasureSource.Undefined;
-            Assert.Equal(7.5f, part.CalculateListPrice());
-            Assert.False(part.StandardListPriceDependsOnCutLength);
-        }
-
-        [Fact]
-        public void APartStoredAsCutLengthUnitIsPricedByItsLength()
-        {
-            // 291's paste stores "Cut Length Unit" as 2 and "Resell Unit" as 1.
+            // 291's paste stores "Cut Length Unit" (058's PartCutUnitOfMeasure) as 2 and "Resell Unit" as 1.
             Part part = new Part(0) { AllowsCutLength = true, ListPriceAdder = 5, ListPricePerUnit = 2.5f, CutLength = 12 };
             part.PricingUnitOfMeasureSource = (PartUnitOfMeasureSource)2;
             Assert.Equal(35f, part.CalculateListPrice());
+            Assert.True(part.StandardListPriceDependsOnCutLength);
+
             part.PricingUnitOfMeasureSource = (PartUnitOfMeasureSource)1;
             Assert.Equal(7.5f, part.CalculateListPrice());
+            Assert.False(part.StandardListPriceDependsOnCutLength);
         }
 
         [Fact]
