@@ -120,15 +120,18 @@ namespace ZALDETIA.ApplicationObject.Tests
         public void ATerminalSessionCopiesTheListedFilesThatAreNotSharedAndRecordsTheSync()
         {
             DateTime autoloaderRan = new DateTime(2026, 12, 1, 10, 0, 0);
-            clsApplicationObject appObject = Login(autoloaderRan, @"\Data\Parts.mdb", @"\reporting.mdb", @"\Configurators\PP\PP1\PK10\ParadigmPlus.mdb", @"\Configurators\PP\PP1\PK42\ParadigmPlus.mdb");
+            clsApplicationObject appObject = Login(autoloaderRan, @"\Data\Parts.mdb", @"\reporting.mdb", @"\Configurators\PP\PP1\PK10\ParadigmPlus.mdb", @"\Configurators\PP\PP1\PK42\ParadigmPlus.mdb",
+                @"\PKTools\Configurators\PP\PP1\PK10\ParadigmPlus.mdb");
 
             Assert.True(ProfileHas(@"\Data\Parts.mdb"));
             Assert.False(ProfileHas(@"\reporting.mdb"));
             Assert.True(ProfileHas(@"\Configurators\PP\PP1\PK10\ParadigmPlus.mdb"));
             Assert.False(ProfileHas(@"\Configurators\PP\PP1\PK42\ParadigmPlus.mdb"));
+            // An old catalog is copied even when a folder before PP1 starts with PK.
+            Assert.True(ProfileHas(@"\PKTools\Configurators\PP\PP1\PK10\ParadigmPlus.mdb"));
             string[] record = File.ReadAllLines(Path.Combine(m_sProfile, "LastUpdated.txt"));
             Assert.Equal(autoloaderRan.ToString(CultureInfo.InvariantCulture), record[0]);
-            Assert.Equal(5, record.Length);
+            Assert.Equal(6, record.Length);
             Assert.StartsWith(@"\Data\Parts.mdb#", record[1]);
             Assert.Equal(m_sProfile + "\\", ZALDETIA.ApplicationPrefs.ApplicationPrefs.PreferencesDirectory);
 
@@ -159,14 +162,6 @@ namespace ZALDETIA.ApplicationObject.Tests
             LoginWith("SharedDatabasesForTerminalServices=\"Catalog\"", new DateTime(2026, 12, 1, 10, 0, 0), @"\Configurators\PP\PP1\PK-1\ParadigmPlus.mdb");
 
             Assert.False(ProfileHas(@"\Configurators\PP\PP1\PK-1\ParadigmPlus.mdb"));
-        }
-
-        [Fact]
-        public void AnOldCatalogIsCopiedEvenWhenAFolderBeforePP1StartsWithPK()
-        {
-            Login(new DateTime(2026, 12, 1, 10, 0, 0), @"\PKTools\Configurators\PP\PP1\PK10\ParadigmPlus.mdb");
-
-            Assert.True(ProfileHas(@"\PKTools\Configurators\PP\PP1\PK10\ParadigmPlus.mdb"));
         }
 
         [Fact]
