@@ -9,32 +9,18 @@ namespace ZALDETIA.BOMGenerator.GUI.Tests
     /// <summary>The base unit selector (015) the grid view's properties and the main window pick products with.</summary>
     public class BaseUnitSelectorTests
     {
+        /// <summary>
+        /// The short description criterion keeps the units that hold it, case sensitively; Add is offered only while
+        /// no unit has exactly the criteria typed: a short description that only part of a unit's holds still lets a new unit be added.
+        /// </summary>
         [Fact]
-        public void ShortDescriptionCriterionKeepsTheUnitsThatHoldItCaseSensitively()
+        public void ShortDescriptionCriterionKeepsTheUnitsThatHoldItCaseSensitivelyAndAddIsOfferedOnlyWhileNoUnitHasExactlyIt()
         {
             using (BaseUnitSelector selector = new BaseUnitSelector())
             {
                 selector.AvailableBaseUnits.Add(new BaseUnit { ID = "1", ShortDescription = "Front Door" });
                 selector.AvailableBaseUnits.Add(new BaseUnit { ID = "2", ShortDescription = "front door" });
                 selector.AvailableBaseUnits.Add(new BaseUnit { ID = "3", ShortDescription = "Casement" });
-                selector.Controls.Find("tbxShortDescription", true)[0].Text = "Door";
-
-                selector.SetAvailableCriteria(new AssemblyList(), new RoutingCodeList(), new InstructionList(), new PartList(), new InstructionList());
-
-                Assert.Equal(new[] { "1" }, selector.CurrentFilteredBaseUnits.Select(u => u.ID));
-            }
-        }
-
-        /// <summary>
-        /// Add is offered only while no unit has exactly the criteria typed: a short description that only
-        /// part of a unit's holds still lets a new unit be added.
-        /// </summary>
-        [Fact]
-        public void AddIsOfferedOnlyWhileNoUnitHasExactlyTheCriteria()
-        {
-            using (BaseUnitSelector selector = new BaseUnitSelector())
-            {
-                selector.AvailableBaseUnits.Add(new BaseUnit { ID = "1", ShortDescription = "Front Door" });
                 Control add = selector.Controls.Find("btnAdd", true)[0];
                 foreach (var typed in new[] { new { Text = "Door", Offered = true }, new { Text = "Front Door", Offered = false } })
                 {
