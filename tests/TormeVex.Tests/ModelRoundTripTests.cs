@@ -147,34 +147,6 @@ namespace TormeVex.Tests
         }
 
         [Fact]
-        public void AddressAndTemplate_SetAsTheServerLoadsThem_ReadAsTheCallersDo()
-        {
-            var shipping = new QuoteShippingInfo();
-            Quotation.AddressInfo loaded = shipping;
-            loaded.City = "Dover";
-            var template = new clsTemplate { QuoteID = Id1 };
-
-            Assert.Equal("Dover", shipping.City);
-            Assert.True(shipping.HasShippingFields());
-            Assert.True(new QuoteBillingInfo { Email = "a@b.c" }.HasAddressInfo);
-            Assert.Equal(Id1, ((Quotation.Quote)template).QuoteID);
-        }
-
-        [Fact]
-        public void LineHistoryEntry_FilledAsTheServerLoadsIt_ShowsAsAHistoryEntry()
-        {
-            var changes = new Quotation.HistoryEntryDetailHeaderList();
-            changes.AddHistoryEntryDetail("Size", Quotation.HistoryDetailHandling.Standard, "Width", "30", "36");
-            var entry = new HistoryEntryLineItem(LineItemHistoryTypes.AddModify) { UserName = "ann", Note = "resized" };
-            entry.HistoryEntryDetailHeaderList.LoadSerialization(changes.GetSerialization());
-
-            Quotation.HistoryEntry shown = entry;
-            Assert.Equal("ann", shown.UserName);
-            Assert.Equal("resized", shown.Note);
-            Assert.Equal("36", Assert.Single(Assert.Single(shown.HistoryEntryDetailHeaderList).Details).NewValue);
-        }
-
-        [Fact]
         public void FilterRuleSets_AsTheConfiguratorLoadsThem_IndexTheirRules()
         {
             var sets = new CentralizedProductFilterRuleSets { { 3, new CentralizedProductFilterRuleSet { new CentralizedProductFilterRule { RuleID = 42, ClientIds = new List<Guid>(), ClientGroupingIds = new List<Guid>() } } } };

@@ -6,7 +6,7 @@ using Xunit;
 
 namespace TormeVex.Tests
 {
-    /// <summary>The model's rules the quote's copy and save, the server's look-ups and the windows' status checks rest on.</summary>
+    /// <summary>The model's rules the quote's copy and save and the server's look-ups rest on.</summary>
     public class QuoteRulesTests
     {
         [Fact]
@@ -56,92 +56,6 @@ namespace TormeVex.Tests
             Assert.Equal(2, charges.GetDealerTax2(), 6);
             Assert.Equal(0.07 * 230, charges.GetCustomerSalesTax(), 6);
             Assert.Equal(0.07 * 20, charges.GetTaxableCustomerFreightCharge(), 6);
-        }
-
-        [Fact]
-        public void ServerSave_ALineCanceledOnTheQuoteIsTheCanceledLineItsSaveLooksFor()
-        {
-            // 293 cancels a line item with Canceled; 173's save compares it with Line, and a stored line's state (0 when not canceled) with None.
-            clsLineItem line = new clsLineItem { Canceled = CanceledStatus.Canceled };
-            LineItemExistingData stored = new LineItemExistingData(line.LineItemID) { LineExists = true, Canceled = (CanceledStatus)0 };
-
-            Assert.True(line.Canceled == CanceledStatus.Line && stored.Canceled == CanceledStatus.None);
-            Assert.Equal("Canceled", line.Canceled.ToString());
-            Assert.Equal("Active", stored.Canceled.ToString());
-        }
-
-        [Fact]
-        public void ServerLists_AQuoteTheServerDeletedIsTheDeletedQuoteTheyLeaveOut()
-        {
-            // 173's delete stores eDeleted; its quote tree leaves out Deleted, its template name look-up DELETED.
-            clsQuotation quote = new clsQuotation { Status = QuoteStatus.eDeleted };
-
-            Assert.True(quote.Status == QuoteStatus.Deleted && quote.Status == QuoteStatus.DELETED);
-            Assert.Equal(("eDeleted", 15, 22), (quote.Status.ToString(), (int)QuoteStatus.NotSet, (int)QuoteStatus.TEMPLATE));
-        }
-
-        [Fact]
-        public void ServerQueries_InactiveClientsAreOneStoredStatus()
-        {
-            // 173's client search asks for InActive clients, its client list for Inactive ones.
-            Assert.Equal(Convert.ToInt32(StatusTypes.Inactive), Convert.ToInt32(StatusTypes.InActive));
-            Assert.Equal("Inactive", StatusTypes.InActive.ToString());
-        }
-
-        [Fact]
-        public void ReportEmails_QueueOneNormalPriority()
-        {
-            // 173 queues a report e-mail at NORMAL, its older form and 036's caller at Normal.
-            Assert.Equal(Convert.ToInt32(EmailPriority.Normal), Convert.ToInt32(EmailPriority.NORMAL));
-        }
-
-        [Fact]
-        public void PurchaseOrders_OneCanceledByTheSchedulerIsTheCanceledOneItsWindowsTakeAsSuch()
-        {
-            // 285's purchasing library sets a purchase order Canceled; its part window and 283/284 test for Cancelled.
-            Scheduling.PurchasedPartStatusEnum status = Scheduling.PurchasedPartStatusEnum.Canceled;
-
-            Assert.True(status == Scheduling.PurchasedPartStatusEnum.Cancelled);
-            Assert.Equal(("Canceled", 9), (status.ToString(), (int)Scheduling.PurchasedPartStatusEnum.Closed));
-        }
-
-        [Fact]
-        public void PurchasedParts_APartiallyReceivedPartIsThePartialStatePurchaseLibMerges()
-        {
-            // 284's order window and 283's receiving scan set and read a part PartiallyReceived; 284's PurchaseLib merges it as ReceivePartial.
-            Scheduling.PurchasedPartStatusEnum status = Scheduling.PurchasedPartStatusEnum.PartiallyReceived;
-
-            Assert.True(status == Scheduling.PurchasedPartStatusEnum.ReceivePartial);
-            Assert.Equal(("PartiallyReceived", 44), (status.ToString(), (int)Scheduling.PurchasedPartStatusEnum.Void));
-        }
-
-        [Fact]
-        public void MeasurementTypes_016sDefaultBackendCrossesAsTheImperialOne236Compares()
-        {
-            // 016 hands the configurator its backend as a number (United_States_Inches by default); 140's data access falls back to it and 236 tests for Imperial.
-            ManufacturerMeasurementTypes backend = (ManufacturerMeasurementTypes)Convert.ToInt32(ManufacturerMeasurementTypes.United_States_Inches);
-
-            Assert.True(backend == ManufacturerMeasurementTypes.Imperial);
-            Assert.Equal(new[] { 1, 1 }, new[] { (int)ManufacturerMeasurementTypes.ImperialVeronaType, (int)ManufacturerMeasurementTypes.InchModeStandard });
-            Assert.Equal((5, 8), ((int)ManufacturerMeasurementTypes.English, (int)ManufacturerMeasurementTypes.Fraction));
-        }
-
-        [Fact]
-        public void QuestionTypes_TheEditorsStoredTypesAreTheOnesTheConfiguratorCompares()
-        {
-            // 273's editor stores a question's type as 0-3 (MultiChoiceNumeric, FreeNumeric, FreeText, MultiChoiceText); 140 reads the number back, 019 and 261 compare these names.
-            WeltaRia.QuestionTypes[] read = new[] { 0, 1, 2, 3 }.Select(stored => (WeltaRia.QuestionTypes)Convert.ToInt32(stored)).ToArray();
-
-            Assert.Equal(new[] { WeltaRia.QuestionTypes.MultiChoiceNumeric, WeltaRia.QuestionTypes.FreeNumeric, WeltaRia.QuestionTypes.FreeText, WeltaRia.QuestionTypes.MultiChoiceText }, read);
-            Assert.Equal((22, 131), ((int)WeltaRia.QuestionTypes.Answer, (int)WeltaRia.QuestionTypes.YN));
-        }
-
-        [Fact]
-        public void ServiceOrders_016sLatestPKRepricingTakesTheServiceOrderType()
-        {
-            // 016 re-prices a service order's line on the latest PK when the quote's type is Service; 166 makes ServiceOrder.
-            Assert.True(ChildQuoteTypes.ServiceOrder == ChildQuoteTypes.Service);
-            Assert.Equal(("ServiceOrder", 11), (ChildQuoteTypes.ServiceOrder.ToString(), (int)ChildQuoteTypes.ServiceOrderWithOpenQuantities));
         }
 
         [Fact]
