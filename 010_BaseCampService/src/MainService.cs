@@ -634,6 +634,7 @@ namespace BaseCampService
 
         private void StartEmailQueue()
         {
+            if (m_oTimerEmailQueue != null) m_oTimerEmailQueue.Dispose();
             m_oTimerEmailQueue = new System.Threading.Timer(new System.Threading.TimerCallback(ProcessTimerEvent), TimerObjects.EmailQueue, 0, m_iEmailQueueTimerMS);
         }
 

@@ -179,6 +179,69 @@ namespace BaseCampService.Tests
             Directory.Delete(sAppPath, true);
         }
 
+        /// <summary>
+        /// Each start attempt while the web services are down (every 30 seconds; run here in turn) starts the
+        /// e-mail timer again: one timer stays, so once the web services answer a queued e-mail is tried once
+        /// each TicksEmailQueue (each attempt's timer tried it once more).
+        /// </summary>
+        [Fact]
+        public void StartAttemptsWhileTheWebServicesAreDownLeaveOneEmailTimer()
+        {
+            string sAppPath = Path.Combine(Path.GetTempPath(), "BaseCampTest" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(Path.Combine(sAppPath, "ServiceLogs"));
+            File.WriteAllText(Path.Combine(sAppPath, "BaseCampAdvancedOptions.xml"), "<BaseCampAdvancedOptions><StartupDelayMinutes>60</StartupDelayMinutes>"
+                + "<EmailQueueMaxSendAttempts>100</EmailQueueMaxSendAttempts></BaseCampAdvancedOptions>");
+            System.Net.Sockets.TcpListener oFree = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+            oFree.Start();
+            int iPort = ((System.Net.IPEndPoint)oFree.LocalEndpoint).Port;
+            oFree.Stop();
+            File.WriteAllText(Path.Combine(sAppPath, "DevConfig.xml"), "<DevConfig><WebServices>http://127.0.0.1:" + iPort + "/BaseCampServices.asmx</WebServices>"
+                + "<TicksEmailQueue>3000</TicksEmailQueue><SuppressAutoUpdate>true</SuppressAutoUpdate></DevConfig>");
+            // no mail server is configured: each try fails and counts an attempt
+            EmailQueue.Enqueue(sAppPath, "ops@example.com", "Subject", "Body");
+            string sEmail = Directory.GetFiles(Path.Combine(sAppPath, "EmailQueue"))[0];
+
+            MainService oService = new MainService(new LogFile(Path.Combine(Path.Combine(sAppPath, "ServiceLogs"), "error.log")), sAppPath);
+            typeof(ServiceBase).GetMethod("OnStart", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, new object[] { new string[0] });
+            MethodInfo oStartupEvents = typeof(MainService).GetMethod("ProcessStartupEvents", BindingFlags.Instance | BindingFlags.NonPublic);
+            for (int i = 0; i < 3; i++)
+            {
+                oStartupEvents.Invoke(oService, new object[] { null });
+                Thread.Sleep(i < 2 ? 1000 : 500);
+            }
+
+            // the web services are back for 3.5 s: one tick of the one timer
+            System.Net.HttpListener oServer = new System.Net.HttpListener();
+            oServer.Prefixes.Add("http://127.0.0.1:" + iPort + "/");
+            oServer.Start();
+            new Thread(() =>
+            {
+                try
+                {
+                    while (true)
+                    {
+                        System.Net.HttpListenerContext oContext = oServer.GetContext();
+                        byte[] bReply = System.Text.Encoding.UTF8.GetBytes("<IsAliveResponse><IsAlive>true</IsAlive></IsAliveResponse>");
+                        oContext.Response.OutputStream.Write(bReply, 0, bReply.Length);
+                        oContext.Response.Close();
+                    }
+                }
+                catch (Exception)
+                {
+                    // stopped
+                }
+            }) { IsBackground = true }.Start();
+            Thread.Sleep(3500);
+            typeof(ServiceBase).GetMethod("OnStop", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, null);
+            Thread.Sleep(500);
+            oServer.Stop();
+
+            System.Xml.XmlDocument oEmail = new System.Xml.XmlDocument();
+            oEmail.Load(sEmail);
+            Assert.Equal("1", oEmail.DocumentElement.GetAttribute("Attempts"));
+            Directory.Delete(sAppPath, true);
+        }
+
         [Fact]
         public void AutoloaderArgumentsForCurrentClientOnTerminalServer()
         {
