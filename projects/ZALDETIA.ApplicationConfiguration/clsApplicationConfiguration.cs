@@ -188,7 +188,7 @@ namespace ZALDETIA.ApplicationConfiguration
         public bool AllowTiffExportForReports { get; private set; }
         /// <summary>Whether reports are sent through the e-mail queue, from the report viewer's Email item.</summary>
         public bool UseEmailQueueForReports { get; private set; }
-        /// <summary>How many seconds a report may run; 0 for no limit.</summary>
+        /// <summary>How many milliseconds a report may run (ReportHelper's time-out, as the scheduler's 30000); 0 for no limit.</summary>
         public int ActiveReportsTimeout { get; private set; }
         /// <summary>Whether the report viewer shows the buttons that e-mail the report and print the special order contract.</summary>
         public bool DisplaySpecialReportButtons { get; private set; }
