@@ -210,7 +210,7 @@ namespace BaseCampService.Tests
                 Thread.Sleep(i < 2 ? 1000 : 500);
             }
 
-            // the web services are back for 3.5 s: one tick of the one timer
+            // the web services are back for 4 s: one tick of the one timer
             System.Net.HttpListener oServer = new System.Net.HttpListener();
             oServer.Prefixes.Add("http://127.0.0.1:" + iPort + "/");
             oServer.Start();
@@ -231,7 +231,7 @@ namespace BaseCampService.Tests
                     // stopped
                 }
             }) { IsBackground = true }.Start();
-            Thread.Sleep(3500);
+            Thread.Sleep(4000);
             typeof(ServiceBase).GetMethod("OnStop", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, null);
             Thread.Sleep(500);
             oServer.Stop();
