@@ -29,7 +29,6 @@ namespace WeltaRia.Data
         Guid EditWindowSetStandard(Guid StandardID, string Name, float Height, float Width, string Serialization, int HashValue, int WSID, int NumberWide);
         Guid AddWindowSetStandard2(Guid StandardID, string Name, float Height, float Width, int HashValue, int WSID, int NumberWide, Guid GroupID);
         Guid EditWindowSetStandard2(Guid StandardID, string Name, float Height, float Width, int HashValue, int WSID, int NumberWide, Guid GroupID);
-        string GetWindowStandard(Guid StandardID);
         string GetWindowSetStandard(Guid StandardID);
         object GetWindowSetStandardClass(Guid StandardID);
         object GetWindowSetStandard2Class(Guid StandardID);

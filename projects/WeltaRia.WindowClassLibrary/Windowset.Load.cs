@@ -1,6 +1,7 @@
 using System;
 using System.Xml;
 using TormeVex;
+using TormeVex.Preferences;
 using static WeltaRia.SerializationReader;
 
 namespace WeltaRia
@@ -99,6 +100,33 @@ namespace WeltaRia
             }
             LibraryObject?.RunWindowsetInitialSetup("LoadWindowsetPKSerialization", this, node);
             bLoadingWindowset = false;
+        }
+
+        /// <summary>
+        /// Reads back a windowsetstandard element as GetStandardSerialization writes it: its windows, each the
+        /// brand's window of its WID loaded with its own window standard, at its grid positions; its vertical mulls.
+        /// </summary>
+        public override string LoadStandardSerialization(string sXML, bool CheckPKUpdate, clsPreferencesList Preferences)
+        {
+            var document = new XmlDocument();
+            document.LoadXml(sXML);
+            var dataAccess = DataAccess as Data.IWindowDataAccess;
+            Windows.Clear();
+            foreach (XmlNode w in Items(document.DocumentElement, "windows", "window"))
+            {
+                AWindow window = dataAccess?.GetWindow(Int(w, "wid", 0), this) as AWindow
+                    ?? new Window { LibraryObject = LibraryObject, ParadigmPlusAppConfig = ParadigmPlusAppConfig, DataAccess = DataAccess };
+                window.ParentWindowset = this;
+                Windows.Add(window);
+                Guid standardID = Id(w, "standardid", Guid.Empty);
+                if (standardID != Guid.Empty && dataAccess != null)
+                    window.LoadSerialization(dataAccess.GetWindowStandard(standardID), CheckPKUpdate);
+                window.StandardID = standardID;
+                window.GridPositions = ReadGridPositions(w);
+            }
+            foreach (XmlNode m in Items(document.DocumentElement, "mulls", "mull"))
+                ReadMull(m, mulls, AnsweredBy.Unanswered).Orientation = MullOrientations.Vertical;
+            return string.Empty;
         }
 
         /// <summary>Points the set's X offset reference at the group's set of the saved ID, once the group's sets are all read.</summary>
