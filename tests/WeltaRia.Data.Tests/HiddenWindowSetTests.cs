@@ -29,7 +29,7 @@ public class HiddenWindowSetTests : IDisposable
             connection.Open();
             foreach (string sql in new[] {
                 "CREATE TABLE DBSchema (SchemaVersion int)",
-                "INSERT INTO DBSchema VALUES (" + (int)DBSchemaVersions.Version_4_1_4 + ")",
+                "INSERT INTO DBSchema VALUES (@Version)",
                 "CREATE TABLE windowsets (windowsetid int, Moniker text, DISPNAME text, NAME text)",
                 "INSERT INTO windowsets VALUES (7, 'WS7', 'Double Hung', 'DH')",
                 "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
@@ -38,7 +38,11 @@ public class HiddenWindowSetTests : IDisposable
                 "CREATE TABLE ProductFiltersToWindowSets (ProductFilterID int, WindowSetID int)",
                 "INSERT INTO ProductFiltersToWindowSets VALUES (1, 7)" })
             {
-                using (SQLiteCommand command = new SQLiteCommand(sql, connection)) command.ExecuteNonQuery();
+                using (SQLiteCommand command = new SQLiteCommand(sql, connection))
+                {
+                    command.Parameters.AddWithValue("@Version", (int)DBSchemaVersions.Version_4_1_4);
+                    command.ExecuteNonQuery();
+                }
             }
         }
         using (LocalDataAccess data = new LocalDataAccess())

@@ -19,7 +19,8 @@ public class LocalDataAccessTests : IDisposable
     {
         Directory.CreateDirectory(m_sDir);
         m_sDatabase = Path.Combine(m_sDir, "paradigmplus.db3");
-        Execute("CREATE TABLE DBSchema (SchemaVersion int)",
+        Execute(new object[] { "@Mulling", Mulling.ToString(), "@A", Guid.NewGuid().ToString(), "@B", Guid.NewGuid().ToString(), "@C", Guid.NewGuid().ToString() },
+                "CREATE TABLE DBSchema (SchemaVersion int)",
                 "INSERT INTO DBSchema VALUES (4)",
                 "CREATE TABLE windowsets (windowsetid int, Moniker text, DISPNAME text, NAME text, TreeID int, Facing int, Stackable int, KeepGrowVisible int, CenterStack int, MullsDefineStandard int)",
                 "INSERT INTO windowsets VALUES (7, 'WS7', 'Double Hung', 'DH', 3, 0, 1, 0, 1, 1)",
@@ -34,12 +35,12 @@ public class LocalDataAccessTests : IDisposable
                 "CREATE TABLE LayoutQuestionsToAnswers (WindowSetID int, QuestionID text, AnswerID text)",
                 "CREATE TABLE LayoutAnswersHoverData (AnswerID text, Text text)",
                 "CREATE TABLE WindowSetSystemSettings (ID text, WindowSetID int, Name text, SysValue real)",
-                "INSERT INTO WindowSetSystemSettings VALUES ('" + Guid.NewGuid() + "', 7, 'MaxWide', 4)",
-                "INSERT INTO LayoutQuestions VALUES ('" + Mulling + "', 1, 'Mulling', 0, 0, 0, 1, 0, 'MULLING')",
-                "INSERT INTO WindowSetsToLayoutQuestions VALUES (7, '" + Mulling + "', 'SIDE')",
-                "INSERT INTO LayoutAnswers VALUES ('" + Guid.NewGuid() + "', 1, 'Side by side', 'SIDE', 0, 'SIDE', '', '', 1)",
-                "INSERT INTO LayoutAnswers VALUES ('" + Guid.NewGuid() + "', 1, 'Stacked', 'STACK', 0, 'STACK', '', '', 2)",
-                "INSERT INTO LayoutQuestionsToAnswers SELECT 7, '" + Mulling + "', AnswerID FROM LayoutAnswers");
+                "INSERT INTO WindowSetSystemSettings VALUES (@A, 7, 'MaxWide', 4)",
+                "INSERT INTO LayoutQuestions VALUES (@Mulling, 1, 'Mulling', 0, 0, 0, 1, 0, 'MULLING')",
+                "INSERT INTO WindowSetsToLayoutQuestions VALUES (7, @Mulling, 'SIDE')",
+                "INSERT INTO LayoutAnswers VALUES (@B, 1, 'Side by side', 'SIDE', 0, 'SIDE', '', '', 1)",
+                "INSERT INTO LayoutAnswers VALUES (@C, 1, 'Stacked', 'STACK', 0, 'STACK', '', '', 2)",
+                "INSERT INTO LayoutQuestionsToAnswers SELECT 7, @Mulling, AnswerID FROM LayoutAnswers");
     }
 
     public void Dispose()
@@ -50,6 +51,12 @@ public class LocalDataAccessTests : IDisposable
 
     private void Execute(params string[] statements)
     {
+        Execute(new object[0], statements);
+    }
+
+    /// <summary>Runs the statements with the given name/value pairs bound as their parameters.</summary>
+    private void Execute(object[] values, params string[] statements)
+    {
         using (SQLiteConnection connection = new SQLiteConnection("Data Source=" + m_sDatabase))
         {
             connection.Open();
@@ -57,6 +64,8 @@ public class LocalDataAccessTests : IDisposable
             {
                 using (SQLiteCommand command = new SQLiteCommand(sql, connection))
                 {
+                    for (int i = 0; i < values.Length; i += 2)
+                        command.Parameters.AddWithValue((string)values[i], values[i + 1]);
                     command.ExecuteNonQuery();
                 }
             }
@@ -114,10 +123,11 @@ public class LocalDataAccessTests : IDisposable
     /// <summary>Opens the database with product group 2, 'Retired', ended in 2001, tied by the given ProductGroupLinks rows.</summary>
     private LocalDataAccess OpenWithARetiredProductGroup(params string[] links)
     {
-        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Version6,
+        Execute(new object[] { "@Version", (int)DBSchemaVersions.Version6, "@ObjectType", (int)WindowObjectTypes.Windowset },
+                "UPDATE DBSchema SET SchemaVersion = @Version",
                 "ALTER TABLE windowsets ADD COLUMN ShapeID int", "ALTER TABLE windowsets ADD COLUMN ProductTypeID int", "ALTER TABLE windowsets ADD COLUMN SeriesID int",
                 "ALTER TABLE windowsets ADD COLUMN ProductConfigurationID int", "ALTER TABLE windowsets ADD COLUMN BaseProductTypeID int",
-                "ALTER TABLE windowsets ADD COLUMN ObjectTypeID int DEFAULT " + (int)WindowObjectTypes.Windowset,
+                "ALTER TABLE windowsets ADD COLUMN ObjectTypeID int", "UPDATE windowsets SET ObjectTypeID = @ObjectType",
                 "CREATE TABLE Tree (ID int, Parent int, TokenNodeID int)", "CREATE TABLE WindowsToWindowSets (WID int, WSID int)",
                 "CREATE TABLE windowsetstandards (standardid text, width real, height real, name text, hashvalue text, VisibleInConfigurator int, numberwide int, wsid int)", "CREATE TABLE Inclusions (WindowSetID int, WindowSetIncluded int)",
                 "ALTER TABLE LayoutQuestions ADD COLUMN IncludeInAttributeDisplay int", "ALTER TABLE LayoutAnswers ADD COLUMN InfoLinkURL text",
@@ -128,7 +138,8 @@ public class LocalDataAccessTests : IDisposable
                 "CREATE TABLE ProductGroupsToClients (ProductGroupID INTEGER, ClientID TEXT)",
                 "CREATE TABLE ProductGroupLinks (ProductGroupID INTEGER, ObjectIDGuid TEXT, ObjectIDInt INTEGER, LinkType INTEGER, ObjectID2Guid TEXT, ObjectID2Int INTEGER, ObjectID3Guid TEXT, ObjectID3Int INTEGER, ObjectID4Guid TEXT, ObjectID4Int INTEGER, ObjectID5Guid TEXT, ObjectID5Int INTEGER)",
                 "INSERT INTO ProductGroups VALUES (2, 'Retired', 0, 0, '2000-01-01 00:00:00', '2001-01-01 00:00:00', NULL, NULL, NULL, NULL)");
-        Execute(links);
+        Execute(new object[] { "@Mulling", Mulling.ToString(), "@Question", (int)TormeVex.ProductGroups.LinkedObjectsForProductGroups.Question,
+            "@WSIDtoLayoutQ", (int)TormeVex.ProductGroups.LinkedObjectsForProductGroups.WSIDtoLayoutQ, "@WSIDtoLayoutQtoLayoutA", (int)TormeVex.ProductGroups.LinkedObjectsForProductGroups.WSIDtoLayoutQtoLayoutA }, links);
         return Open(new ParadigmPlusAppConfig(string.Empty, m_sDir) { UseProductGroupDates = true }, null, new ClientInfo { ClientID = Guid.NewGuid() });
     }
 
@@ -136,7 +147,7 @@ public class LocalDataAccessTests : IDisposable
     public void AProductGroupLinkedToALayoutQuestionOfTheWindowSetFiltersThatQuestion()
     {
         // A question's link holds its GUID, which 018 reads into the key's first GUID; 140 asks with the question as iObjectID.
-        using (LocalDataAccess data = OpenWithARetiredProductGroup("INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDGuid, LinkType) VALUES (2, '" + Mulling + "', " + (int)TormeVex.ProductGroups.LinkedObjectsForProductGroups.Question + ")"))
+        using (LocalDataAccess data = OpenWithARetiredProductGroup("INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDGuid, LinkType) VALUES (2, @Mulling, @Question)"))
         {
             Question mulling = Assert.Single(((AWindowset)data.GetWindowSet(7)).LayoutQuestions);
             Assert.Equal(TormeVex.ProductGroups.FilteringTypes.FilteredBecauseOfProductGroupDates, mulling.FilterType);
@@ -149,8 +160,8 @@ public class LocalDataAccessTests : IDisposable
     {
         // A link within a window set holds the window set's number, then the question's and the answer's GUIDs.
         using (LocalDataAccess data = OpenWithARetiredProductGroup(
-            "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, ObjectID2Guid, LinkType) VALUES (2, 7, '" + Mulling + "', " + (int)TormeVex.ProductGroups.LinkedObjectsForProductGroups.WSIDtoLayoutQ + ")",
-            "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, ObjectID2Guid, ObjectID3Guid, LinkType) SELECT 2, 7, '" + Mulling + "', AnswerID, " + (int)TormeVex.ProductGroups.LinkedObjectsForProductGroups.WSIDtoLayoutQtoLayoutA + " FROM LayoutAnswers WHERE BackendName = 'STACK'"))
+            "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, ObjectID2Guid, LinkType) VALUES (2, 7, @Mulling, @WSIDtoLayoutQ)",
+            "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, ObjectID2Guid, ObjectID3Guid, LinkType) SELECT 2, 7, @Mulling, AnswerID, @WSIDtoLayoutQtoLayoutA FROM LayoutAnswers WHERE BackendName = 'STACK'"))
         {
             Question mulling = Assert.Single(((AWindowset)data.GetWindowSet(7)).LayoutQuestions);
             Assert.Equal(TormeVex.ProductGroups.FilteringTypes.FilteredBecauseOfProductGroupDates, mulling.FilterType);
@@ -213,9 +224,10 @@ public class LocalDataAccessTests : IDisposable
             Path.Combine(m_sDir, "configurator.config.enc"));
         File.WriteAllText(Path.Combine(m_sDir, "configuratorIP.config"), "<configurator><config /></configurator>");
         Guid questionID = Guid.NewGuid();
-        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.AddedQuestionExtraFieldTables,
+        Execute(new object[] { "@Version", (int)DBSchemaVersions.AddedQuestionExtraFieldTables, "@Webset", (int)QuestionExtraFieldType.Webset, "@QuestionID", questionID.ToString() },
+                "UPDATE DBSchema SET SchemaVersion = @Version",
                 "CREATE TABLE QuestionExtraValues (QuestionType int, QuestionIntID int, QuestionID text, FieldName text, Value text)",
-                "INSERT INTO QuestionExtraValues VALUES (" + (int)QuestionExtraFieldType.Webset + ", 0, '" + questionID + "', 'Color', 'White')");
+                "INSERT INTO QuestionExtraValues VALUES (@Webset, 0, @QuestionID, 'Color', 'White')");
         using (LocalDataAccess data = Open())
         {
             Assert.Equal("White", data.GetQuestionExtraFields(questionID, QuestionExtraFieldType.Webset)[0].Value);
@@ -236,7 +248,8 @@ public class LocalDataAccessTests : IDisposable
     [Fact]
     public void AUnitsNFRCValuesAreReadOnceForItsSeriesAndProductKey()
     {
-        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.NFRCChangesFileVersion2_69,
+        Execute(new object[] { "@Version", (int)DBSchemaVersions.NFRCChangesFileVersion2_69 },
+                "UPDATE DBSchema SET SchemaVersion = @Version",
                 "CREATE TABLE NFRCValues (GroupID int, UFactor real, CR real, SHGC real, VT real, AL real, ExtraFields text, CPD text, SeriesID int, ProductTypeID int, ShapeID int, BaseProductTypeID int, ProductConfigurationID int)",
                 "INSERT INTO NFRCValues VALUES (5, 0.3, 50, 0.25, 0.5, 0.1, '', 'CPD-1', 2, NULL, NULL, NULL, NULL)",
                 "CREATE TABLE NFRCGroupsToQandA (GroupID int, QuestionGroupBackendName text, QuestionBackendName text, AnswerBackendName text)",
@@ -267,10 +280,11 @@ public class LocalDataAccessTests : IDisposable
     public void AUnitsNFRCValuesAreThoseOfItsShape()
     {
         // The shape's row is more specific than the series' row of the same group.
-        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.NFRCChangesFileVersion2_69,
+        Execute(new object[] { "@Version", (int)DBSchemaVersions.NFRCChangesFileVersion2_69, "@Circle", (int)WindowTypes.Circle },
+                "UPDATE DBSchema SET SchemaVersion = @Version",
                 "CREATE TABLE NFRCValues (GroupID int, UFactor real, CR real, SHGC real, VT real, AL real, ExtraFields text, CPD text, SeriesID int, ProductTypeID int, ShapeID int, BaseProductTypeID int, ProductConfigurationID int)",
                 "INSERT INTO NFRCValues VALUES (5, 0.3, 50, 0.25, 0.5, 0.1, '', 'CPD-1', 2, NULL, NULL, NULL, NULL)",
-                "INSERT INTO NFRCValues VALUES (5, 0.2, 50, 0.25, 0.5, 0.1, '', 'CPD-2', 2, NULL, " + (int)WindowTypes.Circle + ", NULL, NULL)",
+                "INSERT INTO NFRCValues VALUES (5, 0.2, 50, 0.25, 0.5, 0.1, '', 'CPD-2', 2, NULL, @Circle, NULL, NULL)",
                 "CREATE TABLE NFRCGroupsToQandA (GroupID int, QuestionGroupBackendName text, QuestionBackendName text, AnswerBackendName text)",
                 "INSERT INTO NFRCGroupsToQandA VALUES (5, 'MAIN', 'GLASS', 'LOWE')");
         using (LocalDataAccess data = Open())
@@ -465,7 +479,8 @@ public class LocalDataAccessTests : IDisposable
     [Fact]
     public void AWindowSetsLimitationsAreItsSeriesAndTheWildcardRowsForItsUserType()
     {
-        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.ZaldetiaSchemaV5_0_443_11,
+        Execute(new object[] { "@Version", (int)DBSchemaVersions.ZaldetiaSchemaV5_0_443_11 },
+                "UPDATE DBSchema SET SchemaVersion = @Version",
                 "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
                 "CREATE TABLE Limitations (ID int, BackendName text, LimitationType int, UserType int)",
                 "CREATE TABLE LimitationValues (ID int, LimitationID int, SeriesID int, ShapeID int, ProductTypeID int, BaseProductTypeID int, ProductConfigurationID int, LimitationValue text)",
@@ -491,12 +506,13 @@ public class LocalDataAccessTests : IDisposable
     {
         // The editor stores a new lookup group's format as NDimensional; the lookups name that format
         // Version2, New, NewFormat (attributes) and Normalized (attribute pricing).
-        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Version_1_0_3,
+        Execute(new object[] { "@Version", (int)DBSchemaVersions.Version_1_0_3, "@NDimensional", (int)AttributesTableFormat.NDimensional },
+                "UPDATE DBSchema SET SchemaVersion = @Version",
                 "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
                 "CREATE TABLE AttributesGroup (GroupID int, AttributesFormat int)",
                 "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
-                "INSERT INTO AttributesGroup VALUES (5, " + (int)AttributesTableFormat.NDimensional + ")",
-                "INSERT INTO AttrPricingGroup VALUES (6, " + (int)AttributesTableFormat.NDimensional + ")",
+                "INSERT INTO AttributesGroup VALUES (5, @NDimensional)",
+                "INSERT INTO AttrPricingGroup VALUES (6, @NDimensional)",
                 "CREATE TABLE AttributesN (GroupID int, Attr1 text, Attr2 text, Attr3 text, AttrValue text)",
                 "INSERT INTO AttributesN VALUES (5, 'White', 'Vinyl', '-', 'W1')",
                 "CREATE TABLE AttrPricingN (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real)",
@@ -513,7 +529,8 @@ public class LocalDataAccessTests : IDisposable
     [Fact]
     public void AnAttributePriceIsTheNewestStartedRowOfThePriceBookAndSegmentAsked()
     {
-        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Schema27,
+        Execute(new object[] { "@Version", (int)DBSchemaVersions.Schema27 },
+                "UPDATE DBSchema SET SchemaVersion = @Version",
                 "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
                 "CREATE TABLE ProductGroups (ID int, StartQuoteDate datetime, StopQuoteDate datetime)",
                 "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime, PriceBook int, BizSegment text, ProdGroupID int)",
@@ -556,7 +573,8 @@ public class LocalDataAccessTests : IDisposable
     public void AnAttributePriceOfTheSchemaBeforePriceBooksAndSegmentsIsTheNewestStartedRow()
     {
         // Schema2 added the effective date; the price book, segment and product group columns came later (Schema8, Schema27).
-        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Schema2,
+        Execute(new object[] { "@Version", (int)DBSchemaVersions.Schema2 },
+                "UPDATE DBSchema SET SchemaVersion = @Version",
                 "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
                 "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
                 "INSERT INTO AttrPricing VALUES (0, 'Color', 'White', '-', 10, '2000-01-01 00:00:00')",
@@ -569,11 +587,12 @@ public class LocalDataAccessTests : IDisposable
     [Fact]
     public void ADimensionalAttributeIsTheExactSizesValueElseTheNextWiderThenTheNextTaller()
     {
-        Execute("CREATE TABLE DimAttrPricing (ID text, Code text, GroupID text, Width real, Height real, AttrValue text)",
-                "INSERT INTO DimAttrPricing VALUES ('" + Guid.NewGuid() + "', 'Sash', '1', 30, 40, 'A')",
-                "INSERT INTO DimAttrPricing VALUES ('" + Guid.NewGuid() + "', 'Sash', '1', 32, 40, 'B')",
-                "INSERT INTO DimAttrPricing VALUES ('" + Guid.NewGuid() + "', 'Sash', '1', 31, 40, 'C')",
-                "INSERT INTO DimAttrPricing VALUES ('" + Guid.NewGuid() + "', 'Sash', '1', 30, 42, 'D')");
+        Execute(new object[] { "@A", Guid.NewGuid().ToString(), "@B", Guid.NewGuid().ToString(), "@C", Guid.NewGuid().ToString(), "@D", Guid.NewGuid().ToString() },
+                "CREATE TABLE DimAttrPricing (ID text, Code text, GroupID text, Width real, Height real, AttrValue text)",
+                "INSERT INTO DimAttrPricing VALUES (@A, 'Sash', '1', 30, 40, 'A')",
+                "INSERT INTO DimAttrPricing VALUES (@B, 'Sash', '1', 32, 40, 'B')",
+                "INSERT INTO DimAttrPricing VALUES (@C, 'Sash', '1', 31, 40, 'C')",
+                "INSERT INTO DimAttrPricing VALUES (@D, 'Sash', '1', 30, 42, 'D')");
         using (LocalDataAccess data = Open())
         {
             // The PK library's call: code, group, size, return code (width rounded first).
@@ -591,12 +610,13 @@ public class LocalDataAccessTests : IDisposable
     [Fact]
     public void TheProductFiltersOfTheContextHideTheirWindowSetsSaveThoseAnInverseFilterKeeps()
     {
-        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.Version107,
+        Execute(new object[] { "@Version", (int)DBSchemaVersions.Version107, "@Inspire", (int)WebConfiguratorContext.Inspire },
+                "UPDATE DBSchema SET SchemaVersion = @Version",
                 "CREATE TABLE ConfiguratorSettings (Name text, Value text)",
                 "CREATE TABLE ProductFilters (ID int, PKClientGroupingID int, SecuritySettingName text, ConfiguratorContext int, FilterDirection int)",
                 "INSERT INTO ProductFilters VALUES (1, NULL, NULL, NULL, 0)",
                 "INSERT INTO ProductFilters VALUES (2, NULL, NULL, NULL, 1)",
-                "INSERT INTO ProductFilters VALUES (3, NULL, NULL, " + (int)WebConfiguratorContext.Inspire + ", 0)",
+                "INSERT INTO ProductFilters VALUES (3, NULL, NULL, @Inspire, 0)",
                 "CREATE TABLE ProductFiltersToWindowSets (ProductFilterID int, WindowSetID int)",
                 "INSERT INTO ProductFiltersToWindowSets VALUES (1, 7), (1, 8), (2, 8), (3, 9)");
         using (LocalDataAccess data = Open())
@@ -612,10 +632,11 @@ public class LocalDataAccessTests : IDisposable
         // The editor stores a question's extra fields under its QuestionExtraFieldType (273's generated
         // enums): a window question's under 1, a layout question's under 16.
         Guid window = Guid.NewGuid(), layout = Guid.NewGuid();
-        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.AddedQuestionExtraFieldTables,
+        Execute(new object[] { "@Version", (int)DBSchemaVersions.AddedQuestionExtraFieldTables, "@Window", window.ToString(), "@Layout", layout.ToString() },
+                "UPDATE DBSchema SET SchemaVersion = @Version",
                 "CREATE TABLE QuestionExtraValues (QuestionType int, QuestionIntID int, QuestionID text, FieldName text, Value text)",
-                "INSERT INTO QuestionExtraValues VALUES (1, 0, '" + window + "', 'Color', 'White')",
-                "INSERT INTO QuestionExtraValues VALUES (16, 0, '" + layout + "', 'Mulling', 'Side')");
+                "INSERT INTO QuestionExtraValues VALUES (1, 0, @Window, 'Color', 'White')",
+                "INSERT INTO QuestionExtraValues VALUES (16, 0, @Layout, 'Mulling', 'Side')");
         using (LocalDataAccess data = Open())
         {
             Assert.Equal("White", Assert.Single(data.GetQuestionExtraFields(window, QuestionExtraFieldType.Window)).Value);
@@ -627,12 +648,12 @@ public class LocalDataAccessTests : IDisposable
     public void ANomenclaturesEffectiveVersionIsItsLatestThatStartsByTheQuotesDate()
     {
         string today = DateTime.Today.ToString("yyyy-MM-dd HH:mm:ss"), later = DateTime.Today.AddDays(10).ToString("yyyy-MM-dd HH:mm:ss");
-        Execute("CREATE TABLE Nomenclatures (ID int, BackendName text, WindowSetID int)",
+        Execute(new object[] { "@Today", today, "@Later", later }, "CREATE TABLE Nomenclatures (ID int, BackendName text, WindowSetID int)",
                 "INSERT INTO Nomenclatures VALUES (1, 'DH', 7)",
                 "CREATE TABLE NomenclatureVersions (ID int, NomenclatureID int, BackendName text, DisplayName text, EffectiveFrom datetime)",
                 "INSERT INTO NomenclatureVersions VALUES (10, 1, 'DH2000', 'Double Hung 2000', '2000-01-01 00:00:00')",
-                "INSERT INTO NomenclatureVersions VALUES (11, 1, 'DHToday', 'Double Hung today', '" + today + "')",
-                "INSERT INTO NomenclatureVersions VALUES (12, 1, 'DHLater', 'Double Hung later', '" + later + "')");
+                "INSERT INTO NomenclatureVersions VALUES (11, 1, 'DHToday', 'Double Hung today', @Today)",
+                "INSERT INTO NomenclatureVersions VALUES (12, 1, 'DHLater', 'Double Hung later', @Later)");
         using (LocalDataAccess data = Open())
         {
             // The configurator's nomenclature step asks for the window set's version (effective on the quote's date, today).
@@ -647,7 +668,8 @@ public class LocalDataAccessTests : IDisposable
     [Fact]
     public void AProductListsTilesAreReadWithTheirWindowSets()
     {
-        Execute("UPDATE DBSchema SET SchemaVersion = " + (int)DBSchemaVersions.SchemaV9_5,
+        Execute(new object[] { "@Version", (int)DBSchemaVersions.SchemaV9_5 },
+                "UPDATE DBSchema SET SchemaVersion = @Version",
                 "CREATE TABLE ProductListQuestions (QuestionID text, DisplayName text, BackendName text, QuestionOrder int, InfoLinkURL text, HelpText text)",
                 "CREATE TABLE ProductListAnswers (AnswerID text, DisplayName text, BackendName text, AnswerOrder int, InfoLinkURL text, HelpText text, HelpImage text)",
                 "CREATE TABLE ProductListQuestionsToAnswers (ProductListID int, QuestionID text, AnswerID text)",

@@ -40,19 +40,21 @@ public class ProductGroupDatesTests : IDisposable
                 "CREATE TABLE ProductGroupLinks (ProductGroupID INTEGER, ObjectIDGuid TEXT, ObjectIDInt INTEGER, LinkType INTEGER, ObjectID2Guid TEXT, ObjectID2Int INTEGER, ObjectID3Guid TEXT, ObjectID3Int INTEGER, ObjectID4Guid TEXT, ObjectID4Int INTEGER, ObjectID5Guid TEXT, ObjectID5Int INTEGER)",
                 "INSERT INTO ProductGroups VALUES (1, 'Current', 0, 0, '2000-01-01 00:00:00', '2999-01-01 00:00:00', NULL, NULL, NULL, NULL)",
                 "INSERT INTO ProductGroups VALUES (2, 'Retired', 0, 0, '2000-01-01 00:00:00', '2001-01-01 00:00:00', NULL, NULL, NULL, NULL)",
-                "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, LinkType) VALUES (1, 7, " + (int)LinkedObjectsForProductGroups.WindowSet + ")",
-                "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, LinkType) VALUES (2, 8, " + (int)LinkedObjectsForProductGroups.WindowSet + ")",
+                "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, LinkType) VALUES (1, 7, @WindowSet)",
+                "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, LinkType) VALUES (2, 8, @WindowSet)",
                 "CREATE TABLE Tree (ID int, Parent int, Name text, TreeOrder int, Icon blob)",
                 "INSERT INTO Tree VALUES (1, 0, 'Windows', 1, NULL)",
                 "INSERT INTO Tree VALUES (2, 1, 'Current', 1, NULL)",
                 "INSERT INTO Tree VALUES (3, 1, 'Retired', 2, NULL)",
                 "INSERT INTO Tree VALUES (4, 1, 'No group', 3, NULL)",
                 // The editor links a tree node to its product groups as TreeNode (239's frmTreeNode).
-                "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, LinkType) VALUES (1, 2, " + (int)LinkedObjectsForProductGroups.TreeNode + ")",
-                "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, LinkType) VALUES (2, 3, " + (int)LinkedObjectsForProductGroups.TreeNode + ")" })
+                "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, LinkType) VALUES (1, 2, @TreeNode)",
+                "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, LinkType) VALUES (2, 3, @TreeNode)" })
             {
                 using (var command = new SQLiteCommand(sql, connection))
                 {
+                    command.Parameters.AddWithValue("@WindowSet", (int)LinkedObjectsForProductGroups.WindowSet);
+                    command.Parameters.AddWithValue("@TreeNode", (int)LinkedObjectsForProductGroups.TreeNode);
                     command.ExecuteNonQuery();
                 }
             }
