@@ -101,7 +101,8 @@ namespace ZALDETIA.CallOldParadigm.Tests
             using (DbConnection connection = localData.GetDBConnection())
             using (DbCommand command = connection.CreateCommand())
             {
-                command.CommandText = "UPDATE Versions SET IncrementalPKType = " + (int)IncrementalPKTypes.Incremental;
+                command.CommandText = "UPDATE Versions SET IncrementalPKType = @IncrementalPKType";
+                ((System.Data.SQLite.SQLiteCommand)command).Parameters.AddWithValue("@IncrementalPKType", (int)IncrementalPKTypes.Incremental);
                 command.ExecuteNonQuery();
                 command.CommandText = "SELECT ConfiguratorID FROM Configurators";
                 version = localData.GetNewestVersion(new Guid((string)command.ExecuteScalar()));

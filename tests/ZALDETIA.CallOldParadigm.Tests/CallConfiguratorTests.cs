@@ -30,10 +30,11 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 {
                     command.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
                         "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
-                        "INSERT INTO Configurators VALUES ('" + configuratorID + "', 1, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
-                        "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 100, 2, 'PK100'), ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 2, 'PK101');" +
+                        "INSERT INTO Configurators VALUES (@ConfiguratorID, 1, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
+                        "INSERT INTO Versions VALUES (@Version100, @ConfiguratorID, 100, 2, 'PK100'), (@Version101, @ConfiguratorID, 101, 2, 'PK101');" +
                         "CREATE TABLE BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT);" +
                         "CREATE TABLE TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased TEXT);";
+                    Bind(command, "@ConfiguratorID", configuratorID.ToString(), "@Version100", Guid.NewGuid().ToString(), "@Version101", Guid.NewGuid().ToString());
                     command.ExecuteNonQuery();
                 }
                 ConfiguratorStruct newest = localData.GetNewestVersion(configuratorID);
@@ -62,11 +63,11 @@ namespace ZALDETIA.CallOldParadigm.Tests
             {
                 clsDataAccess localData = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
                 Guid configuratorID = Guid.NewGuid(), version101 = Guid.NewGuid();
-                Execute(localData.GetDBConnection(),
+                ExecuteWith(localData.GetDBConnection(), new object[] { "@ConfiguratorID", configuratorID.ToString(), "@Version101", version101.ToString() },
                     "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT)",
                     "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT)",
-                    "INSERT INTO Configurators VALUES ('" + configuratorID + "', 1, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator')",
-                    "INSERT INTO Versions VALUES ('" + version101 + "', '" + configuratorID + "', 101, 2, 'PK101')",
+                    "INSERT INTO Configurators VALUES (@ConfiguratorID, 1, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator')",
+                    "INSERT INTO Versions VALUES (@Version101, @ConfiguratorID, 101, 2, 'PK101')",
                     "CREATE TABLE TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased TEXT)",
                     "INSERT INTO TransformationPKInfo VALUES (101, 3, 1, '2024-05-01')");
                 CallConfigurator callConfigurator = new CallConfigurator(localData.GetNewestVersion(configuratorID), null, localData, null, Guid.Empty, null, null);
@@ -102,11 +103,12 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 {
                     command.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
                         "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT, LocalDataAccessType INT);" +
-                        "INSERT INTO Configurators VALUES ('" + configuratorID + "', 1, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
-                        "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 100, 2, 'PK100', 1), ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 2, 'PK101', " + (int)LocalDataAccessTypes.OLEDB + ");" +
+                        "INSERT INTO Configurators VALUES (@ConfiguratorID, 1, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
+                        "INSERT INTO Versions VALUES (@Version100, @ConfiguratorID, 100, 2, 'PK100', 1), (@Version101, @ConfiguratorID, 101, 2, 'PK101', @OLEDB);" +
                         "CREATE TABLE BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT);" +
                         "CREATE TABLE TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased TEXT);" +
                         "INSERT INTO BrandVersions VALUES (1, 101, 0, 101), (1, 101, 1, 101);";
+                    Bind(command, "@ConfiguratorID", configuratorID.ToString(), "@Version100", Guid.NewGuid().ToString(), "@Version101", Guid.NewGuid().ToString(), "@OLEDB", (int)LocalDataAccessTypes.OLEDB);
                     command.ExecuteNonQuery();
                 }
                 ConfiguratorStruct newest = localData.GetNewestVersion(configuratorID);
@@ -337,11 +339,11 @@ namespace ZALDETIA.CallOldParadigm.Tests
             {
                 CallConfigurator callConfigurator = ConfiguratorOverABrand(folder, pkRoot);
                 // The brand database's quick codes: none of the standards, one of its QuickCode table (WeltaRia.Data's Standard).
-                Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "pk101", "ParadigmPlus.db3")),
+                ExecuteWith(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "pk101", "ParadigmPlus.db3")), new object[] { "@ID", Guid.NewGuid().ToString() },
                     "CREATE TABLE WindowsetStandards (standardid text, quickcode text, WSID int)",
                     "CREATE TABLE WindowsetStandards2 (standardid text, quickcode text, WSID int, Height real, Width real, numberwide int)",
                     "CREATE TABLE QuickCode (id text, code text, stopatlayout int, Windowsetid int, numberwide int)",
-                    "INSERT INTO QuickCode VALUES ('" + Guid.NewGuid() + "', 'DH1', 0, 7, 1)");
+                    "INSERT INTO QuickCode VALUES (@ID, 'DH1', 0, 7, 1)");
                 CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), QuickCode = "DH1" };
                 Assert.True(callConfigurator.NewLineItemMasterFromQuickCode(parameters), parameters.ErrorMessage);
                 Assert.Contains("<wsid Value=\"7\"", parameters.LineItemMaster.UnitConfiguration);
@@ -383,11 +385,12 @@ namespace ZALDETIA.CallOldParadigm.Tests
         {
             clsDataAccess localData = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
             Guid configuratorID = Guid.NewGuid();
-            Execute(localData.GetDBConnection(),
+            ExecuteWith(localData.GetDBConnection(), new object[] { "@ConfiguratorID", configuratorID.ToString(), "@VersionID", Guid.NewGuid().ToString(),
+                "@OLEDB", (int)LocalDataAccessTypes.OLEDB, "@VBNET", (int)CompiledPKDLLTypes.VBNET },
                 "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT)",
                 "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT, LocalDataAccessType INT, CompiledPKDLLType INT)",
-                "INSERT INTO Configurators VALUES ('" + configuratorID + "', 0, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator')",
-                "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 4, 'PK101', " + (int)LocalDataAccessTypes.OLEDB + ", " + (int)CompiledPKDLLTypes.VBNET + ")",
+                "INSERT INTO Configurators VALUES (@ConfiguratorID, 0, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator')",
+                "INSERT INTO Versions VALUES (@VersionID, @ConfiguratorID, 101, 4, 'PK101', @OLEDB, @VBNET)",
                 "CREATE TABLE BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT)",
                 "CREATE TABLE TransformationPKInfo (PKVersion INT, BrandID INT, IsTransformationRelease INT, DateReleased TEXT)",
                 "INSERT INTO BrandVersions VALUES (0, 101, 0, 101)");
@@ -397,7 +400,8 @@ namespace ZALDETIA.CallOldParadigm.Tests
             string pkFolder = Path.Combine(pkRoot, "pk101");
             Guid colors = Guid.NewGuid(), color = Guid.NewGuid();
             Directory.CreateDirectory(pkFolder);
-            Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkFolder, "ParadigmPlus.db3")),
+            ExecuteWith(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkFolder, "ParadigmPlus.db3")), new object[] { "@Colors", colors.ToString(), "@Color", color.ToString(),
+                "@White", Guid.NewGuid().ToString(), "@Black", Guid.NewGuid().ToString() },
                 "CREATE TABLE DBSchema (SchemaVersion int)",
                 "INSERT INTO DBSchema VALUES (4)",
                 "CREATE TABLE windowsets (windowsetid int, Moniker text, DISPNAME text, NAME text, TreeID int, Facing int, Stackable int, KeepGrowVisible int, CenterStack int, MullsDefineStandard int)",
@@ -427,15 +431,15 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 "CREATE TABLE windows (windowid int, Moniker text, WrapID int)",
                 "INSERT INTO windows VALUES (12, 'W12', 1)",
                 "CREATE TABLE QuestionGroups (GroupID text, GroupName text, BackendName text, GroupOrder int)",
-                "INSERT INTO QuestionGroups VALUES ('" + colors + "', 'Colors', 'COLORS', 1)",
+                "INSERT INTO QuestionGroups VALUES (@Colors, 'Colors', 'COLORS', 1)",
                 "CREATE TABLE Questions (QuestionID text, GroupID text, CausesRedraw int, QuestionType int, uomConversion int, Visible int, BackendName text, CommonLogicValue int, DeleteGlass int, QuestionOrder int, DisplayName text)",
-                "INSERT INTO Questions VALUES ('" + color + "', '" + colors + "', 0, 0, 0, 1, 'COLOR', 0, 0, 1, 'Color')",
+                "INSERT INTO Questions VALUES (@Color, @Colors, 0, 0, 0, 1, 'COLOR', 0, 0, 1, 'Color')",
                 "CREATE TABLE WindowsToQuestions (WindowID int, QuestionID text, DefinesStandard int, DefaultAnswer text)",
-                "INSERT INTO WindowsToQuestions VALUES (12, '" + color + "', 0, 'WHITE')",
+                "INSERT INTO WindowsToQuestions VALUES (12, @Color, 0, 'WHITE')",
                 "CREATE TABLE Answers (AnswerID text, Visible int, DisplayName text, StringValue text, FloatValue real, AnswerOrder int, BackendName text, HelpImage text, HelpDescription text)",
-                "INSERT INTO Answers VALUES ('" + Guid.NewGuid() + "', 1, 'White', 'WHITE', 0, 1, 'WHITE', '', ''), ('" + Guid.NewGuid() + "', 1, 'Black', 'BLACK', 40, 2, 'BLACK', '', '')",
+                "INSERT INTO Answers VALUES (@White, 1, 'White', 'WHITE', 0, 1, 'WHITE', '', ''), (@Black, 1, 'Black', 'BLACK', 40, 2, 'BLACK', '', '')",
                 "CREATE TABLE WindowQuestionsToAnswers (WindowID int, QuestionID text, AnswerID text, leadtime int)",
-                "INSERT INTO WindowQuestionsToAnswers SELECT 12, '" + color + "', AnswerID, 0 FROM Answers",
+                "INSERT INTO WindowQuestionsToAnswers SELECT 12, @Color, AnswerID, 0 FROM Answers",
                 "CREATE TABLE WrappingQuestionGroups (GroupID text, GroupName text, BackendName text, GroupOrder int)",
                 "CREATE TABLE WrappingQuestions (QuestionID text, GroupID text, QuestionOrder int)",
                 "CREATE TABLE WrapToQuestions (WrapID int, QuestionID text, DefaultAnswer text)");
@@ -472,6 +476,12 @@ namespace ZALDETIA.CallOldParadigm.Tests
 
         private static void Execute(DbConnection connection, params string[] statements)
         {
+            ExecuteWith(connection, new object[0], statements);
+        }
+
+        /// <summary>Runs the statements with the given name/value pairs bound as their parameters.</summary>
+        private static void ExecuteWith(DbConnection connection, object[] values, params string[] statements)
+        {
             using (connection)
             {
                 if (connection.State != System.Data.ConnectionState.Open) connection.Open();
@@ -479,9 +489,16 @@ namespace ZALDETIA.CallOldParadigm.Tests
                     using (DbCommand command = connection.CreateCommand())
                     {
                         command.CommandText = sql;
+                        Bind(command, values);
                         command.ExecuteNonQuery();
                     }
             }
+        }
+
+        private static void Bind(DbCommand command, params object[] values)
+        {
+            for (int i = 0; i < values.Length; i += 2)
+                ((System.Data.SQLite.SQLiteCommand)command).Parameters.AddWithValue((string)values[i], values[i + 1]);
         }
     }
 }

@@ -27,7 +27,8 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 using (DbConnection connection = localData.GetDBConnection())
                 using (DbCommand command = connection.CreateCommand())
                 {
-                    command.CommandText = "UPDATE Versions SET IncrementalPKType = " + (int)IncrementalPKTypes.Incremental;
+                    command.CommandText = "UPDATE Versions SET IncrementalPKType = @IncrementalPKType";
+                    ((System.Data.SQLite.SQLiteCommand)command).Parameters.AddWithValue("@IncrementalPKType", (int)IncrementalPKTypes.Incremental);
                     command.ExecuteNonQuery();
                     command.CommandText = "SELECT ConfiguratorID FROM Configurators";
                     ConfiguratorStruct version = localData.GetNewestVersion(new Guid((string)command.ExecuteScalar()));

@@ -23,19 +23,19 @@ namespace ZALDETIA.CallOldParadigm.Tests
             {
                 // 172's configurator over the brand, with its quick code DH1, installed as another type (1), which runs in a domain of its own.
                 typeof(CallConfiguratorTests).GetMethod("ConfiguratorOverABrand", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { folder, pkRoot });
-                Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "pk101", "ParadigmPlus.db3")),
+                Execute(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "pk101", "ParadigmPlus.db3")), new object[] { "@ID", Guid.NewGuid().ToString() },
                     "CREATE TABLE WindowsetStandards (standardid text, quickcode text, WSID int)",
                     "CREATE TABLE WindowsetStandards2 (standardid text, quickcode text, WSID int, Height real, Width real, numberwide int)",
                     "CREATE TABLE QuickCode (id text, code text, stopatlayout int, Windowsetid int, numberwide int)",
-                    "INSERT INTO QuickCode VALUES ('" + Guid.NewGuid() + "', 'DH1', 0, 7, 1)");
+                    "INSERT INTO QuickCode VALUES (@ID, 'DH1', 0, 7, 1)");
                 File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WeltaRia.Client.dll"), Path.Combine(pkRoot, "WeltaRia.Client.dll"));
                 // The window and door configurator (type 0) on the same version, whose new line asks for the switch.
                 clsDataAccess localData = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
                 Guid switching = Guid.NewGuid();
-                Execute(localData.GetDBConnection(),
+                Execute(localData.GetDBConnection(), new object[] { "@Switching", switching.ToString(), "@ClassName", typeof(SwitchingConfigurator).FullName, "@VersionID", Guid.NewGuid().ToString() },
                     "UPDATE Configurators SET ConfiguratorType = 1",
-                    "INSERT INTO Configurators VALUES ('" + switching + "', 0, 'Switching', 'ZALDETIA.CallOldParadigm.Tests.dll', '" + typeof(SwitchingConfigurator).FullName + "')",
-                    "INSERT INTO Versions SELECT '" + Guid.NewGuid() + "', '" + switching + "', PKVersion, IncrementalPKType, WorkingPath, LocalDataAccessType, CompiledPKDLLType FROM Versions",
+                    "INSERT INTO Configurators VALUES (@Switching, 0, 'Switching', 'ZALDETIA.CallOldParadigm.Tests.dll', @ClassName)",
+                    "INSERT INTO Versions SELECT @VersionID, @Switching, PKVersion, IncrementalPKType, WorkingPath, LocalDataAccessType, CompiledPKDLLType FROM Versions",
                     "INSERT INTO BrandVersions VALUES (1, 101, 0, 101)");
                 CallConfigurator callConfigurator = new CallConfigurator(localData.GetNewestVersion(switching), null, localData, null, Guid.Empty, null, null);
                 CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new clsLineItemMaster() };
@@ -52,9 +52,9 @@ namespace ZALDETIA.CallOldParadigm.Tests
             }
         }
 
-        private static void Execute(System.Data.Common.DbConnection connection, params string[] statements)
+        private static void Execute(System.Data.Common.DbConnection connection, object[] values, params string[] statements)
         {
-            typeof(CallConfiguratorTests).GetMethod("Execute", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { connection, statements });
+            typeof(CallConfiguratorTests).GetMethod("ExecuteWith", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { connection, values, statements });
         }
     }
 

@@ -24,12 +24,12 @@ namespace ZALDETIA.CallOldParadigm.Tests
             {
                 Type brand = typeof(CallConfiguratorTests);
                 brand.GetMethod("ConfiguratorOverABrand", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { folder, pkRoot });
-                brand.GetMethod("Execute", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] {
-                    new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "pk101", "ParadigmPlus.db3")), new[] {
+                brand.GetMethod("ExecuteWith", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] {
+                    new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "pk101", "ParadigmPlus.db3")), new object[] { "@ID", Guid.NewGuid().ToString() }, new[] {
                     "CREATE TABLE WindowsetStandards (standardid text, quickcode text, WSID int)",
                     "CREATE TABLE WindowsetStandards2 (standardid text, quickcode text, WSID int, Height real, Width real, numberwide int)",
                     "CREATE TABLE QuickCode (id text, code text, stopatlayout int, Windowsetid int, numberwide int)",
-                    "INSERT INTO QuickCode VALUES ('" + Guid.NewGuid() + "', 'DH1', 0, 7, 1)" } });
+                    "INSERT INTO QuickCode VALUES (@ID, 'DH1', 0, 7, 1)" } });
                 // The brand as the test PK (version -1, its pk-1 folder), and its configurator as the template run makes it.
                 Directory.Move(Path.Combine(pkRoot, "pk101"), Path.Combine(pkRoot, "pk-1"));
                 PKToolsConfig toolsConfig = new PKToolsConfig(PKToolsConfig.PKTools.PKTestHarness);

@@ -21,25 +21,31 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 CallConfigurator callConfigurator = (CallConfigurator)typeof(CallConfiguratorTests).GetMethod("ConfiguratorOverABrand", BindingFlags.NonPublic | BindingFlags.Static)
                     .Invoke(null, new object[] { folder, pkRoot });
                 Guid group = Guid.NewGuid(), jambDepth = Guid.NewGuid(), standard = Guid.NewGuid(), wide = Guid.NewGuid(), exterior = Guid.NewGuid(), brickmould = Guid.NewGuid(), none = Guid.NewGuid();
+                object[] values = { "@Group", group.ToString(), "@JambDepth", jambDepth.ToString(), "@Standard", standard.ToString(), "@Wide", wide.ToString(),
+                    "@Exterior", exterior.ToString(), "@Brickmould", brickmould.ToString(), "@None", none.ToString() };
                 using (var connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "pk101", "ParadigmPlus.db3")))
                 {
                     connection.Open();
                     foreach (string sql in new[] {
-                        "INSERT INTO WrappingQuestionGroups VALUES ('" + group + "', 'Casing-Jambs-Trim', 'Casing-Jambs-Trim', 1), ('" + exterior + "', 'Exterior', 'Exterior', 0)",
+                        "INSERT INTO WrappingQuestionGroups VALUES (@Group, 'Casing-Jambs-Trim', 'Casing-Jambs-Trim', 1), (@Exterior, 'Exterior', 'Exterior', 0)",
                         "DROP TABLE WrappingQuestions",
                         "CREATE TABLE WrappingQuestions (QuestionID text, GroupID text, QuestionOrder int, CausesRedraw int, QuestionType int, uomConversion int, DisplayName text, Visible int, BackendName text)",
-                        "INSERT INTO WrappingQuestions VALUES ('" + jambDepth + "', '" + group + "', 1, 0, 0, 0, 'Jamb Depth', 1, 'Jamb Depth')",
-                        "INSERT INTO WrappingQuestions VALUES ('" + brickmould + "', '" + exterior + "', 1, 0, 0, 0, 'Brickmould', 1, 'Brickmould')",
-                        "INSERT INTO WrapToQuestions VALUES (1, '" + jambDepth + "', '4 9/16'), (1, '" + brickmould + "', 'None')",
+                        "INSERT INTO WrappingQuestions VALUES (@JambDepth, @Group, 1, 0, 0, 0, 'Jamb Depth', 1, 'Jamb Depth')",
+                        "INSERT INTO WrappingQuestions VALUES (@Brickmould, @Exterior, 1, 0, 0, 0, 'Brickmould', 1, 'Brickmould')",
+                        "INSERT INTO WrapToQuestions VALUES (1, @JambDepth, '4 9/16'), (1, @Brickmould, 'None')",
                         "CREATE TABLE WrappingAnswers (AnswerID text, Visible int, DisplayName text, StringValue text, FloatValue real, AnswerOrder int, BackendName text, HelpImage text, HelpDescription text)",
-                        "INSERT INTO WrappingAnswers VALUES ('" + standard + "', 1, '4 9/16', '4 9/16', 0, 1, '4 9/16', '', ''), ('" + wide + "', 1, '6 9/16', '6 9/16', 0, 2, '6 9/16', '', '')",
+                        "INSERT INTO WrappingAnswers VALUES (@Standard, 1, '4 9/16', '4 9/16', 0, 1, '4 9/16', '', ''), (@Wide, 1, '6 9/16', '6 9/16', 0, 2, '6 9/16', '', '')",
                         "CREATE TABLE WrappingAnswersHoverData (AnswerID text, Text text)",
                         "CREATE TABLE WrapQuestionsToAnswers (WrapID int, QuestionID text, AnswerID text)",
-                        "INSERT INTO WrapQuestionsToAnswers SELECT 1, '" + jambDepth + "', AnswerID FROM WrappingAnswers",
-                        "INSERT INTO WrappingAnswers VALUES ('" + none + "', 1, 'None', 'None', 0, 1, 'None', '', '')",
-                        "INSERT INTO WrapQuestionsToAnswers VALUES (1, '" + brickmould + "', '" + none + "')" })
+                        "INSERT INTO WrapQuestionsToAnswers SELECT 1, @JambDepth, AnswerID FROM WrappingAnswers",
+                        "INSERT INTO WrappingAnswers VALUES (@None, 1, 'None', 'None', 0, 1, 'None', '', '')",
+                        "INSERT INTO WrapQuestionsToAnswers VALUES (1, @Brickmould, @None)" })
                         using (var command = new System.Data.SQLite.SQLiteCommand(sql, connection))
+                        {
+                            for (int i = 0; i < values.Length; i += 2)
+                                command.Parameters.AddWithValue((string)values[i], values[i + 1]);
                             command.ExecuteNonQuery();
+                        }
                 }
                 CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
                 Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
