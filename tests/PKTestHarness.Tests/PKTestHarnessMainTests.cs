@@ -55,8 +55,10 @@ namespace PKTestHarness.Tests
                     Guid configuratorID = WeltaRia.UnitTestHelperRoutines.WindowAndDoorConfiguratorID;
                     command.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
                         "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
-                        "INSERT INTO Configurators VALUES ('" + configuratorID + "', 0, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
-                        "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 2, 'PK101');";
+                        "INSERT INTO Configurators VALUES (@ConfiguratorID, 0, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
+                        "INSERT INTO Versions VALUES (@VersionID, @ConfiguratorID, 101, 2, 'PK101');";
+                    command.Parameters.AddWithValue("@ConfiguratorID", configuratorID.ToString());
+                    command.Parameters.AddWithValue("@VersionID", Guid.NewGuid().ToString());
                     command.ExecuteNonQuery();
                 }
             }
