@@ -124,12 +124,13 @@ namespace TormeVex.Security
         /// <summary>
         /// One config XML: the first encrypted file (decrypted), then each later encrypted file and
         /// each plain (IP) file in order, whose elements' attributes replace the attributes of that
-        /// name in the config, or are added as a config element where none has it.
+        /// name in the config, or are added as a config element where none has it. With no
+        /// encrypted file the config starts empty.
         /// </summary>
         public string DecryptAndUpdateIP(System.Collections.Generic.List<FileInfo> encryptedFiles, System.Collections.Generic.List<FileInfo> ipFiles)
         {
             System.Xml.XmlDocument config = new System.Xml.XmlDocument();
-            config.LoadXml(Decrypt(encryptedFiles[0].FullName));
+            config.LoadXml(encryptedFiles.Count > 0 ? Decrypt(encryptedFiles[0].FullName) : "<config />");
             System.Collections.Generic.List<string> overrides = new System.Collections.Generic.List<string>();
             for (int i = 1; i < encryptedFiles.Count; i++)
                 overrides.Add(Decrypt(encryptedFiles[i].FullName));

@@ -35,6 +35,19 @@ namespace WeltaRia.Grille.Tests
         }
 
         [Fact]
+        public void AFolderWhoseOnlyEncryptedConfigIsAnotherProgramsKeepsTheDefaults()
+        {
+            // A copy of bin/: the Scheduler's encrypted config and plain configs, no configurator's.
+            Directory.CreateDirectory(m_sDir);
+            new Encryption().Encrypt("<scheduler><config HideCustomItemButton=\"true\" /></scheduler>", Path.Combine(m_sDir, "scheduler.config.enc"));
+            File.WriteAllText(Path.Combine(m_sDir, "BraberenIP.config"), "<config />");
+
+            ParadigmPlusAppConfig config = new ParadigmPlusAppConfig(string.Empty, m_sDir);
+
+            Assert.False(config.HideCustomItemButton);
+        }
+
+        [Fact]
         public void TheCacheExclusionListOfTheConfigurationTakesThePKTypesItFlags()
         {
             Directory.CreateDirectory(m_sDir);
