@@ -83,7 +83,10 @@ namespace System.Data.SqlServerCe
 
         protected override DbDataReader ExecuteDbDataReader(CommandBehavior behavior)
         {
-            return Bound().ExecuteReader(behavior);
+            DbDataReader reader = Bound().ExecuteReader(behavior);
+            connection?.Readers.RemoveAll(open => open.IsClosed);
+            connection?.Readers.Add(reader);
+            return reader;
         }
 
         // The SQLite command on this command's connection, with the parameters as they stand now.

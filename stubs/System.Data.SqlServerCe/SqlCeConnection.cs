@@ -11,6 +11,8 @@ namespace System.Data.SqlServerCe
     public sealed class SqlCeConnection : DbConnection
     {
         internal SQLiteConnection Inner;
+        // The readers its commands opened: as SQL Server Compact's, they end with the connection (an open one held the file's lock).
+        internal readonly System.Collections.Generic.List<DbDataReader> Readers = new System.Collections.Generic.List<DbDataReader>();
         private string connectionString;
 
         public SqlCeConnection(string connectionString)
@@ -49,6 +51,8 @@ namespace System.Data.SqlServerCe
 
         public override void Close()
         {
+            Readers.ForEach(reader => reader.Close());
+            Readers.Clear();
             Inner.Close();
         }
 
