@@ -6,7 +6,7 @@ namespace ZALDETIA.LocalDataAccess
     public partial class clsDataAccess
     {
         /// <summary>The autoloader's DLL lists of the PK versions; created on the first read when missing, as the reports' table.</summary>
-        private const string cPKDLLListTable = "CREATE TABLE IF NOT EXISTS PKDLLList (ConfiguratorType INT, PKVersion INT, DLLListXML TEXT)";
+        private const string cPKDLLListTable = "CREATE TABLE IF NOT EXISTS PKDLLList (ID INT NOT NULL PRIMARY KEY, ConfiguratorType INT, PKVersion INT, DLLListXML TEXT)";
 
         /// <summary>
         /// The PK version's DLL list XML as the autoloader keeps it in the local PKDLLList table (one row for a

@@ -22,5 +22,28 @@ namespace ZALDETIA.LocalDataAccess.Tests
             Assert.Equal(string.Empty, access.GetPKVersionXML(0, 101));
             Assert.Equal(string.Empty, access.GetPKVersionXML(0, 102));
         }
+
+        /// <summary>
+        /// The table the harness's read makes where the local database has none takes the lists the
+        /// Autoloader records later (008's UpdateConfiguratorPKDLLList, keyed by ID), a PK version's second list
+        /// replacing its first.
+        /// </summary>
+        [Fact]
+        public void TheTableTheHarnessMakesTakesTheAutoloadersLists()
+        {
+            string braberen = db.Folder + "Braberen.sdf";
+            clsDataAccess access = new clsDataAccess(TormeVex.Brands.BrandDatabaseType.SqlLite, braberen, db.Folder, db.UserID, new ZALDETIA.ApplicationConfiguration.LocalDataAccessConfiguration(), new CacheOptions());
+            Assert.Equal(string.Empty, access.GetPKVersionXML(22, 5));
+            Guid configuratorID = Guid.NewGuid();
+            using (var connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + braberen))
+            {
+                connection.Open();
+                new System.Data.SQLite.SQLiteCommand("CREATE TABLE Configurators (ConfiguratorID uniqueidentifier PRIMARY KEY, ConfiguratorType int); INSERT INTO Configurators VALUES ('" + configuratorID + "', 22)", connection).ExecuteNonQuery();
+            }
+            AutoloaderLib.AutoloaderLib autoloader = new AutoloaderLib.AutoloaderLib(db.Folder) { Configurator_ID = configuratorID };
+
+            Assert.True(autoloader.UpdateConfiguratorPKDLLList("<a/>", 5) && autoloader.UpdateConfiguratorPKDLLList("<b/>", 5));
+            Assert.Equal("<b/>", access.GetPKVersionXML(22, 5));
+        }
     }
 }
