@@ -43,16 +43,18 @@ namespace WeltaRia.Grille.Tests
                     "CREATE TABLE LayoutQuestionsToAnswers (WindowSetID int, QuestionID text, AnswerID text)",
                     "CREATE TABLE LayoutAnswersHoverData (AnswerID text, Text text)",
                     "CREATE TABLE WindowSetSystemSettings (ID text, WindowSetID int, Name text, SysValue real)",
-                    "INSERT INTO LayoutQuestions VALUES ('" + wide + "', 1, 'Number Wide', 0, 0, 0, 1, 0, 'Number Wide')",
-                    "INSERT INTO WindowSetsToLayoutQuestions VALUES (7, '" + wide + "', '1')",
-                    "INSERT INTO LayoutAnswers VALUES ('" + Guid.NewGuid() + "', 1, '1', '1', 1, '1', '', '', 1)",
-                    "INSERT INTO LayoutAnswers VALUES ('" + Guid.NewGuid() + "', 1, '2', '2', 2, '2', '', '', 2)",
-                    "INSERT INTO LayoutAnswers VALUES ('" + Guid.NewGuid() + "', 1, '3', '3', 3, '3', '', '', 3)",
-                    "INSERT INTO LayoutQuestionsToAnswers SELECT 7, '" + wide + "', AnswerID FROM LayoutAnswers",
+                    "INSERT INTO LayoutQuestions VALUES (@Wide, 1, 'Number Wide', 0, 0, 0, 1, 0, 'Number Wide')",
+                    "INSERT INTO WindowSetsToLayoutQuestions VALUES (7, @Wide, '1')",
+                    "INSERT INTO LayoutAnswers VALUES (@Answer, 1, '1', '1', 1, '1', '', '', 1)",
+                    "INSERT INTO LayoutAnswers VALUES (@Answer, 1, '2', '2', 2, '2', '', '', 2)",
+                    "INSERT INTO LayoutAnswers VALUES (@Answer, 1, '3', '3', 3, '3', '', '', 3)",
+                    "INSERT INTO LayoutQuestionsToAnswers SELECT 7, @Wide, AnswerID FROM LayoutAnswers",
                 })
                 {
                     using (var command = new SQLiteCommand(sql, connection))
                     {
+                        command.Parameters.AddWithValue("@Wide", wide.ToString());
+                        command.Parameters.AddWithValue("@Answer", Guid.NewGuid().ToString());
                         command.ExecuteNonQuery();
                     }
                 }
