@@ -18,8 +18,8 @@ namespace WeltaRia.BusinessLogic.Tests
         public BusinessLogicDECStepsAndDrawingsTests()
         {
             Directory.CreateDirectory(_dir);
-            Execute("CREATE TABLE DBSchema (SchemaVersion int)",
-                "INSERT INTO DBSchema VALUES (" + (int)DBSchemaVersions.Thirty_Second + ")",
+            Execute(new[] { "CREATE TABLE DBSchema (SchemaVersion int)",
+                "INSERT INTO DBSchema VALUES (@Schema)",
                 "CREATE TABLE StepSets (ID int, Displayname text)",
                 "INSERT INTO StepSets VALUES (6, 'Model construction')",
                 "CREATE TABLE Steps (ID int, StepSetID int, DisplayName text, DisplayOrder int)",
@@ -27,7 +27,7 @@ namespace WeltaRia.BusinessLogic.Tests
                 "WindowSetDimensionID text, GrilleAppQuestionID text, GrillePatternQuestionID text, GrilleQuestionID text, ExtensibleMullQuestionID text, " +
                 "SpecialConfiguratorQuestionID text, QuestionType int)",
                 "CREATE TABLE CustomInclusions (WindowSetID int, WindowSetIncluded int, location int)",
-                "INSERT INTO CustomInclusions VALUES (7, 8, " + (int)CustomLocation.LOCATION_OUTSIDE + ")");
+                "INSERT INTO CustomInclusions VALUES (7, 8, @Location)" }, "@Schema", (int)DBSchemaVersions.Thirty_Second, "@Location", (int)CustomLocation.LOCATION_OUTSIDE);
         }
 
         public void Dispose()
@@ -38,7 +38,7 @@ namespace WeltaRia.BusinessLogic.Tests
 
         private string Database { get { return Path.Combine(_dir, "paradigmplus.db3"); } }
 
-        private void Execute(params string[] statements)
+        private void Execute(string[] statements, params object[] namesAndValues)
         {
             using (var connection = new SQLiteConnection("Data Source=" + Database))
             {
@@ -47,6 +47,8 @@ namespace WeltaRia.BusinessLogic.Tests
                 {
                     using (var command = new SQLiteCommand(sql, connection))
                     {
+                        for (int i = 0; i < namesAndValues.Length; i += 2)
+                            command.Parameters.AddWithValue((string)namesAndValues[i], namesAndValues[i + 1]);
                         command.ExecuteNonQuery();
                     }
                 }
@@ -79,7 +81,7 @@ namespace WeltaRia.BusinessLogic.Tests
         [Fact]
         public void StepsComeFromThePKsChoice()
         {
-            Execute("INSERT INTO StepSets VALUES (5, '5 series parts')");
+            Execute(new[] { "INSERT INTO StepSets VALUES (5, '5 series parts')" });
             using (var data = Open())
             {
                 var current = new AvailableStepSetInformation { ID = 2 };
@@ -103,11 +105,12 @@ namespace WeltaRia.BusinessLogic.Tests
         {
             var glass = new Question { BackendName = "Glass", QuestionID = Guid.NewGuid() };
             var color = new Question { BackendName = "Color", QuestionID = Guid.NewGuid() };
-            Execute("INSERT INTO StepSets VALUES (5, '5 series parts')",
+            Execute(new[] { "INSERT INTO StepSets VALUES (5, '5 series parts')",
                 "INSERT INTO Steps VALUES (1, 5, 'Glass', 2)", "INSERT INTO Steps VALUES (2, 5, 'Color', 1)", "INSERT INTO Steps VALUES (3, 5, 'Size', 3)",
-                "INSERT INTO StepMembers (StepID, DisplayOrder, QuestionID, QuestionType) VALUES (1, 1, '" + glass.QuestionID + "', 0)",
-                "INSERT INTO StepMembers (StepID, DisplayOrder, QuestionID, QuestionType) VALUES (2, 1, '" + color.QuestionID + "', 0)",
-                "INSERT INTO StepMembers (StepID, DisplayOrder, QuestionID, QuestionType) VALUES (3, 1, '" + Guid.NewGuid() + "', 0)");
+                "INSERT INTO StepMembers (StepID, DisplayOrder, QuestionID, QuestionType) VALUES (1, 1, @Glass, 0)",
+                "INSERT INTO StepMembers (StepID, DisplayOrder, QuestionID, QuestionType) VALUES (2, 1, @Color, 0)",
+                "INSERT INTO StepMembers (StepID, DisplayOrder, QuestionID, QuestionType) VALUES (3, 1, @Other, 0)" },
+                "@Glass", glass.QuestionID.ToString(), "@Color", color.QuestionID.ToString(), "@Other", Guid.NewGuid().ToString());
             using (var data = Open())
             {
                 var group = GroupOfOneWindow(data, WindowsetModelHooksTests.Library(WindowsetModelHooksTests.BuildOutput), 7);

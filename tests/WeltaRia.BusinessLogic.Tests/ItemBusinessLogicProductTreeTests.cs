@@ -39,11 +39,13 @@ namespace WeltaRia.BusinessLogic.Tests
                     "CREATE TABLE DBSchema (SchemaVersion int)",
                     "INSERT INTO DBSchema VALUES (4)",
                     "CREATE TABLE Tree (ID int, Parent int, Name text, TreeOrder int, Icon blob)",
-                    "INSERT INTO Tree VALUES (" + (brandID * 10) + ", 0, '" + category + "', 1, NULL)",
+                    "INSERT INTO Tree VALUES (@ID, 0, @Name, 1, NULL)",
                 })
                 {
                     using (var command = new SQLiteCommand(sql, connection))
                     {
+                        command.Parameters.AddWithValue("@ID", brandID * 10);
+                        command.Parameters.AddWithValue("@Name", category);
                         command.ExecuteNonQuery();
                     }
                 }

@@ -43,15 +43,18 @@ namespace WeltaRia.BusinessLogic.Tests
                     "CREATE TABLE LayoutQuestionsToAnswers (WindowSetID int, QuestionID text, AnswerID text)",
                     "CREATE TABLE LayoutAnswersHoverData (AnswerID text, Text text)",
                     "CREATE TABLE WindowSetSystemSettings (ID text, WindowSetID int, Name text, SysValue real)",
-                    "INSERT INTO LayoutQuestions VALUES ('" + Mulling + "', 1, 'Mulling', 0, 0, 0, 1, 0, 'MULLING')",
-                    "INSERT INTO WindowSetsToLayoutQuestions VALUES (7, '" + Mulling + "', 'SIDE')",
-                    "INSERT INTO LayoutAnswers VALUES ('" + Guid.NewGuid() + "', 1, 'Side by side', 'SIDE', 0, 'SIDE', '', '', 1)",
-                    "INSERT INTO LayoutAnswers VALUES ('" + Stacked + "', 1, 'Stacked', 'STACK', 0, 'STACK', '', '', 2)",
-                    "INSERT INTO LayoutQuestionsToAnswers SELECT 7, '" + Mulling + "', AnswerID FROM LayoutAnswers",
+                    "INSERT INTO LayoutQuestions VALUES (@Mulling, 1, 'Mulling', 0, 0, 0, 1, 0, 'MULLING')",
+                    "INSERT INTO WindowSetsToLayoutQuestions VALUES (7, @Mulling, 'SIDE')",
+                    "INSERT INTO LayoutAnswers VALUES (@Answer, 1, 'Side by side', 'SIDE', 0, 'SIDE', '', '', 1)",
+                    "INSERT INTO LayoutAnswers VALUES (@Stacked, 1, 'Stacked', 'STACK', 0, 'STACK', '', '', 2)",
+                    "INSERT INTO LayoutQuestionsToAnswers SELECT 7, @Mulling, AnswerID FROM LayoutAnswers",
                 })
                 {
                     using (var command = new SQLiteCommand(sql, connection))
                     {
+                        command.Parameters.AddWithValue("@Mulling", Mulling.ToString());
+                        command.Parameters.AddWithValue("@Stacked", Stacked.ToString());
+                        command.Parameters.AddWithValue("@Answer", Guid.NewGuid().ToString());
                         command.ExecuteNonQuery();
                     }
                 }
