@@ -33,8 +33,8 @@ namespace ZALDETIA.LocalDataAccess.Tests
             db.Execute("CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT)");
             db.Execute("CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT)");
             db.Execute("CREATE TABLE BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT)");
-            db.Execute("INSERT INTO Configurators VALUES ('" + windows + "', 1, 'Windows', 'a.dll', 'A'), ('" + doors + "', 3, 'Doors', 'b.dll', 'B')");
-            db.Execute("INSERT INTO Versions VALUES ('" + v101 + "', '" + windows + "', 101, 2, 'PK101'), ('" + v100 + "', '" + windows + "', 100, 2, 'PK100'), ('" + v7 + "', '" + doors + "', 7, 2, 'PK7')");
+            db.Execute("INSERT INTO Configurators VALUES (?, 1, 'Windows', 'a.dll', 'A'), (?, 3, 'Doors', 'b.dll', 'B')", windows, doors);
+            db.Execute("INSERT INTO Versions VALUES (?, ?, 101, 2, 'PK101'), (?, ?, 100, 2, 'PK100'), (?, ?, 7, 2, 'PK7')", v101, windows, v100, windows, v7, doors);
             db.Execute("INSERT INTO BrandVersions VALUES (1, 101, 5, 101), (1, 101, 6, NULL), (3, 101, 8, 101)");
             clsDataAccess access = db.Open();
 
