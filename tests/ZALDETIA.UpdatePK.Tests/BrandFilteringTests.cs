@@ -38,7 +38,8 @@ namespace ZALDETIA.UpdatePK.Tests
                 using (DbConnection connection = localData.GetDBConnection())
                 using (DbCommand command = connection.CreateCommand())
                 {
-                    command.CommandText = "INSERT INTO UsersToBrands VALUES ('" + appObject.User.UserID + "', 4)";
+                    command.CommandText = "INSERT INTO UsersToBrands VALUES (@UserID, 4)";
+                    DBFactory.AddParameterGuid(command, "@UserID", appObject.User.UserID, TormeVex.DataProviderType.SQLite);
                     command.ExecuteNonQuery();
                 }
                 QuoteServiceOrderHelper.ApplyBrandFiltering(appObject, quote);

@@ -52,8 +52,11 @@ namespace ZALDETIA.UpdatePK.Tests
                     command.CommandText = "CREATE TABLE IF NOT EXISTS Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
                         "CREATE TABLE IF NOT EXISTS Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
                         "CREATE TABLE IF NOT EXISTS BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT);" +
-                        $"INSERT INTO Configurators VALUES ('{configuratorID}', {(int)ConfiguratorTypes.WindowAndDoor}, 'PK', '', '');" +
-                        $"INSERT INTO Versions VALUES ('{Guid.NewGuid()}', '{configuratorID}', 5, 0, '');";
+                        "INSERT INTO Configurators VALUES (@Configurator, @Type, 'PK', '', '');" +
+                        "INSERT INTO Versions VALUES (@Version, @Configurator, 5, 0, '');";
+                    DBFactory.AddParameterGuid(command, "@Configurator", configuratorID, DataProviderType.SQLite);
+                    DBFactory.AddParameterInt32(command, "@Type", (int)ConfiguratorTypes.WindowAndDoor);
+                    DBFactory.AddParameterGuid(command, "@Version", Guid.NewGuid(), DataProviderType.SQLite);
                     command.ExecuteNonQuery();
                 }
                 clsApplicationObject appObject = new clsApplicationObject { User = new clsUser(), AppConfig = new clsApplicationConfiguration(folder), LocalDataAccess = localData };
@@ -82,7 +85,8 @@ namespace ZALDETIA.UpdatePK.Tests
                 using (DbConnection connection = localData.GetDBConnection())
                 using (DbCommand command = connection.CreateCommand())
                 {
-                    command.CommandText = $"INSERT INTO BrandVersions VALUES ({(int)ConfiguratorTypes.WindowAndDoor}, 5, 7, 4);";
+                    command.CommandText = "INSERT INTO BrandVersions VALUES (@Type, 5, 7, 4);";
+                    DBFactory.AddParameterInt32(command, "@Type", (int)ConfiguratorTypes.WindowAndDoor);
                     command.ExecuteNonQuery();
                 }
                 Assert.Equal(0, questions(line => { line.ProductKnowledgeVer = 4; line.BrandID = 7; }));
@@ -109,8 +113,11 @@ namespace ZALDETIA.UpdatePK.Tests
                 {
                     command.CommandText = "CREATE TABLE IF NOT EXISTS Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
                         "CREATE TABLE IF NOT EXISTS Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
-                        $"INSERT INTO Configurators VALUES ('{configuratorID}', {(int)ConfiguratorTypes.WindowAndDoor}, 'PK', '', '');" +
-                        $"INSERT INTO Versions VALUES ('{Guid.NewGuid()}', '{configuratorID}', 5, 0, '');";
+                        "INSERT INTO Configurators VALUES (@Configurator, @Type, 'PK', '', '');" +
+                        "INSERT INTO Versions VALUES (@Version, @Configurator, 5, 0, '');";
+                    DBFactory.AddParameterGuid(command, "@Configurator", configuratorID, DataProviderType.SQLite);
+                    DBFactory.AddParameterInt32(command, "@Type", (int)ConfiguratorTypes.WindowAndDoor);
+                    DBFactory.AddParameterGuid(command, "@Version", Guid.NewGuid(), DataProviderType.SQLite);
                     command.ExecuteNonQuery();
                 }
                 clsApplicationObject appObject = new clsApplicationObject { User = new clsUser(), AppConfig = new clsApplicationConfiguration(folder), LocalDataAccess = localData };
