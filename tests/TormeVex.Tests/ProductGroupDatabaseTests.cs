@@ -29,10 +29,10 @@ namespace TormeVex.Tests
                         "INSERT INTO ProductGroups VALUES (1, 'Summer', 1, 0, '2024-01-01 00:00:00', '2024-06-01 00:00:00', NULL, NULL, NULL, NULL)",
                         "INSERT INTO ProductGroups VALUES (2, 'Others', 0, 0, NULL, NULL, NULL, NULL, NULL, NULL)",
                         "INSERT INTO ProductGroupsToBusinessSegments VALUES (1, 'RES')",
-                        "INSERT INTO ProductGroupsToClients VALUES (1, '" + Client + "')",
-                        "INSERT INTO ProductGroupsToClients VALUES (2, '" + Guid.NewGuid() + "')",
-                        "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, LinkType) VALUES (1, 42, " + (int)LinkedObjectsForProductGroups.Question + ")",
-                        "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, LinkType) VALUES (2, 42, " + (int)LinkedObjectsForProductGroups.Question + ")");
+                        "INSERT INTO ProductGroupsToClients VALUES (1, @Client)",
+                        "INSERT INTO ProductGroupsToClients VALUES (2, @Other)",
+                        "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, LinkType) VALUES (1, 42, @Question)",
+                        "INSERT INTO ProductGroupLinks (ProductGroupID, ObjectIDInt, LinkType) VALUES (2, 42, @Question)");
 
                     var helper = new clsProductGroupsHelper(new DateTime(2024, 7, 1));
                     IDictionary<string, clsProductGroup> byName;
@@ -67,6 +67,9 @@ namespace TormeVex.Tests
             {
                 using (var command = new SQLiteCommand(sql, conn))
                 {
+                    command.Parameters.AddWithValue("@Client", Client.ToString());
+                    command.Parameters.AddWithValue("@Other", Guid.NewGuid().ToString());
+                    command.Parameters.AddWithValue("@Question", (int)LinkedObjectsForProductGroups.Question);
                     command.ExecuteNonQuery();
                 }
             }
