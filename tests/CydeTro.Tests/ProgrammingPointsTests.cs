@@ -243,8 +243,10 @@ namespace CydeTro.Tests
                 Guid gParts = Guid.NewGuid();
                 command.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
                     "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
-                    "INSERT INTO Configurators VALUES ('" + gParts + "', 13, 'Parts', '', '');" +
-                    "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + gParts + "', 1, 2, 'PK1');";
+                    "INSERT INTO Configurators VALUES (@Parts, 13, 'Parts', '', '');" +
+                    "INSERT INTO Versions VALUES (@Version, @Parts, 1, 2, 'PK1');";
+                DBFactory.AddParameterGuid(command, "@Parts", gParts, DataProviderType.SQLite);
+                DBFactory.AddParameterGuid(command, "@Version", Guid.NewGuid(), DataProviderType.SQLite);
                 command.ExecuteNonQuery();
             }
             m_oAppObject.User.Manufacturer = true;
