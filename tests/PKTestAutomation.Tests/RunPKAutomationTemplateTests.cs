@@ -33,8 +33,11 @@ namespace PKTestAutomation.Tests
                     Guid configuratorID = Guid.NewGuid();
                     command.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
                         "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
-                        "INSERT INTO Configurators VALUES ('" + configuratorID + "', " + (int)ConfiguratorTypes.PK + ", 'PK', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
-                        "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 100, 2, 'PK100');";
+                        "INSERT INTO Configurators VALUES (@Configurator, @Type, 'PK', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
+                        "INSERT INTO Versions VALUES (@Version, @Configurator, 100, 2, 'PK100');";
+                    DBFactory.AddParameterGuid(command, "@Configurator", configuratorID, DataProviderType.SQLite);
+                    DBFactory.AddParameterInt32(command, "@Type", (int)ConfiguratorTypes.PK);
+                    DBFactory.AddParameterGuid(command, "@Version", Guid.NewGuid(), DataProviderType.SQLite);
                     command.ExecuteNonQuery();
                 }
 
