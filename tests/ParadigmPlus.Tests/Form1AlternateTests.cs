@@ -71,9 +71,14 @@ namespace ParadigmPlus.Tests
                 oCommand.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);"
                     + "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);"
                     + "CREATE TABLE BrandVersions (ConfiguratorType INT, PKVersion INT, BrandID INT, BrandPKVersion INT);"
-                    + "INSERT INTO Configurators VALUES ('" + gConfiguratorID + "', 1, 'Windows', '', '')";
-                foreach (int iVersion in PKVersions)
-                    oCommand.CommandText += ";INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + gConfiguratorID + "', " + iVersion + ", 0, '')";
+                    + "INSERT INTO Configurators VALUES (@Configurator, 1, 'Windows', '', '')";
+                ZALDETIA.LocalDataAccess.DBFactory.AddParameterGuid(oCommand, "@Configurator", gConfiguratorID, DataProviderType.SQLite);
+                for (int i = 0; i < PKVersions.Length; i++)
+                {
+                    oCommand.CommandText += ";INSERT INTO Versions VALUES (@Version" + i + ", @Configurator, @PK" + i + ", 0, '')";
+                    ZALDETIA.LocalDataAccess.DBFactory.AddParameterGuid(oCommand, "@Version" + i, Guid.NewGuid(), DataProviderType.SQLite);
+                    ZALDETIA.LocalDataAccess.DBFactory.AddParameterInt32(oCommand, "@PK" + i, PKVersions[i]);
+                }
                 oCommand.ExecuteNonQuery();
             }
         }
