@@ -31,9 +31,11 @@ namespace ZALDETIA.AutoloaderLib.Tests
             using (SQLiteConnection connection = new SQLiteConnection("Data Source=" + Path.Combine(m_sRoot, "Braberen.sdf")))
             {
                 connection.Open();
-                new SQLiteCommand("CREATE TABLE Versions (ConfiguratorID uniqueidentifier, PKVersion int);"
-                    + "INSERT INTO Versions VALUES ('" + configuratorID + "', 98); INSERT INTO Versions VALUES ('" + configuratorID + "', 99);"
-                    + "INSERT INTO Versions VALUES ('" + configuratorID + "', 101)", connection).ExecuteNonQuery();
+                SQLiteCommand command = new SQLiteCommand("CREATE TABLE Versions (ConfiguratorID uniqueidentifier, PKVersion int);"
+                    + "INSERT INTO Versions VALUES (@ID, 98); INSERT INTO Versions VALUES (@ID, 99);"
+                    + "INSERT INTO Versions VALUES (@ID, 101)", connection);
+                command.Parameters.AddWithValue("@ID", configuratorID.ToString());
+                command.ExecuteNonQuery();
             }
             foreach (int pk in new[] { 98, 99 })
             {
