@@ -33,8 +33,10 @@ namespace ZALDETIA.PKTesting.Tests
                 {
                     command.CommandText = "CREATE TABLE Configurators (ConfiguratorID TEXT, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT, ClassName TEXT);" +
                         "CREATE TABLE Versions (VersionID TEXT, ConfiguratorID TEXT, PKVersion INT, IncrementalPKType INT, WorkingPath TEXT);" +
-                        "INSERT INTO Configurators VALUES ('" + configuratorID + "', 1, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
-                        "INSERT INTO Versions VALUES ('" + Guid.NewGuid() + "', '" + configuratorID + "', 101, 2, 'PK101');";
+                        "INSERT INTO Configurators VALUES (@Configurator, 1, 'Windows', 'WeltaRia.Client.dll', 'WeltaRia.WindowAndDoorConfigurator');" +
+                        "INSERT INTO Versions VALUES (@Version, @Configurator, 101, 2, 'PK101');";
+                    DBFactory.AddParameterGuid(command, "@Configurator", configuratorID, DataProviderType.SQLite);
+                    DBFactory.AddParameterGuid(command, "@Version", Guid.NewGuid(), DataProviderType.SQLite);
                     command.ExecuteNonQuery();
                 }
                 clsApplicationObject appObject = new clsApplicationObject { User = new clsUser(), AppConfig = new clsApplicationConfiguration(), DataAccess = localData, LocalDataAccess = localData };
