@@ -48,7 +48,9 @@ namespace UserImportExportResources.Tests
             using (DbCommand command = connection.CreateCommand())
             {
                 command.CommandText = "CREATE TABLE Users (UserID GUID PRIMARY KEY, UserName TEXT, LastServerLogin DATETIME);" +
-                    "INSERT INTO Users VALUES ('" + bob + "', 'bob', NULL); INSERT INTO Users VALUES ('" + ann + "', 'ann', '2024-03-03 10:00:00')";
+                    "INSERT INTO Users VALUES (@Bob, 'bob', NULL); INSERT INTO Users VALUES (@Ann, 'ann', '2024-03-03 10:00:00')";
+                DBFactory.AddParameterGuid(command, "@Bob", bob, TormeVex.DataProviderType.SQLite);
+                DBFactory.AddParameterGuid(command, "@Ann", ann, TormeVex.DataProviderType.SQLite);
                 command.ExecuteNonQuery();
             }
             return new clsApplicationObject { AppConfig = new clsApplicationConfiguration(folder), LocalDataAccess = local };
