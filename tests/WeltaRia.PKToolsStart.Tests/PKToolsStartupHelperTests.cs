@@ -69,9 +69,10 @@ namespace WeltaRia.PKToolsStart.Tests
             new TormeVex.Security.Encryption().Encrypt("<pktools><config EnableBrands=\"true\" EnableBrandFiltering=\"true\" /></pktools>", Path.Combine(m_sApp, "pktools.config.enc"));
             string database = Path.Combine(m_sApp, "Braberen.sdf");
             using (var connection = new System.Data.SQLite.SQLiteConnection("Data Source=" + database))
-            using (var command = new System.Data.SQLite.SQLiteCommand("CREATE TABLE UsersToBrands (UserID GUID, BrandID INT); INSERT INTO UsersToBrands VALUES ('" + userID + "', 4)", connection))
+            using (var command = new System.Data.SQLite.SQLiteCommand("CREATE TABLE UsersToBrands (UserID GUID, BrandID INT); INSERT INTO UsersToBrands VALUES (@UserID, 4)", connection))
             {
                 connection.Open();
+                command.Parameters.AddWithValue("@UserID", userID.ToString());
                 command.ExecuteNonQuery();
             }
             System.Data.SQLite.SQLiteConnection.ClearAllPools();
