@@ -414,8 +414,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
 								}
 								oExtraFields.Add(sExtraField);
 							}
-							// The list itself is assigned, so later rows appending to oExtraFields
-							// also change oQD.ExtraFields.
+							// A copy of the list is assigned, so later rows appending to oExtraFields
+							// leave oQD.ExtraFields as it is.
 							oQD.ExtraFields = (string[])oExtraFields.ToArray(typeof(string));
 
 							//Quote Location, Status and Markup Types

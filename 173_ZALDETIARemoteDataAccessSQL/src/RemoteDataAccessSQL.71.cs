@@ -444,8 +444,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     IsTableStructureExist = true;
                }
 
-               // LinePKAttributes must hold an ArrayList of clsNameValue; any other type makes the
-               // cast or the loop throw before anything is written.
+               // LinePKAttributes holds clsNameValue pairs.
                foreach (clsNameValue nv in quote.LinePKAttributes)
                {
                     // Pairs with an empty or null name or value are skipped, so they are never
