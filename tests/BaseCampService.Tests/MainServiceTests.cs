@@ -196,7 +196,7 @@ namespace BaseCampService.Tests
             int iPort = ((System.Net.IPEndPoint)oFree.LocalEndpoint).Port;
             oFree.Stop();
             File.WriteAllText(Path.Combine(sAppPath, "DevConfig.xml"), "<DevConfig><WebServices>http://127.0.0.1:" + iPort + "/BaseCampServices.asmx</WebServices>"
-                + "<TicksEmailQueue>3000</TicksEmailQueue><SuppressAutoUpdate>true</SuppressAutoUpdate></DevConfig>");
+                + "<TicksEmailQueue>6000</TicksEmailQueue><SuppressAutoUpdate>true</SuppressAutoUpdate></DevConfig>");
             // no mail server is configured: each try fails and counts an attempt
             EmailQueue.Enqueue(sAppPath, "ops@example.com", "Subject", "Body");
             string sEmail = Directory.GetFiles(Path.Combine(sAppPath, "EmailQueue"))[0];
@@ -207,10 +207,10 @@ namespace BaseCampService.Tests
             for (int i = 0; i < 3; i++)
             {
                 oStartupEvents.Invoke(oService, new object[] { null });
-                Thread.Sleep(i < 2 ? 1000 : 500);
+                Thread.Sleep(i < 2 ? 1000 : 2000);
             }
 
-            // the web services are back for 4 s: one tick of the one timer
+            // the web services are back 2 s after the last attempt's own tick, for 6 s: one tick of the one timer
             System.Net.HttpListener oServer = new System.Net.HttpListener();
             oServer.Prefixes.Add("http://127.0.0.1:" + iPort + "/");
             oServer.Start();
@@ -231,7 +231,7 @@ namespace BaseCampService.Tests
                     // stopped
                 }
             }) { IsBackground = true }.Start();
-            Thread.Sleep(4000);
+            Thread.Sleep(6000);
             typeof(ServiceBase).GetMethod("OnStop", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, null);
             Thread.Sleep(500);
             oServer.Stop();
