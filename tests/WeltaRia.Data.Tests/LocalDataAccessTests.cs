@@ -219,8 +219,8 @@ public class LocalDataAccessTests : IDisposable
     [Fact]
     public void QuestionExtraFieldsStayCachedUntilTheirTimeToLivePassesThenReload()
     {
-        // The brand configuration gives the question extra fields a sliding time to live of 0.3 s.
-        new TormeVex.Security.Encryption().Encrypt("<configurator><config /><DataAccessCacheTimeToLiveSettings QuestionExtraFields=\"0.005\" /></configurator>",
+        // The brand configuration gives the question extra fields a sliding time to live of 3 s.
+        new TormeVex.Security.Encryption().Encrypt("<configurator><config /><DataAccessCacheTimeToLiveSettings QuestionExtraFields=\"0.05\" /></configurator>",
             Path.Combine(m_sDir, "configurator.config.enc"));
         File.WriteAllText(Path.Combine(m_sDir, "configuratorIP.config"), "<configurator><config /></configurator>");
         Guid questionID = Guid.NewGuid();
@@ -234,7 +234,7 @@ public class LocalDataAccessTests : IDisposable
             Execute("UPDATE QuestionExtraValues SET Value = 'Black'");
 
             Assert.Equal("White", data.GetQuestionExtraFields(questionID, QuestionExtraFieldType.Webset)[0].Value);
-            System.Threading.Thread.Sleep(700);
+            System.Threading.Thread.Sleep(4000);
             Assert.Equal("Black", data.GetQuestionExtraFields(questionID, QuestionExtraFieldType.Webset)[0].Value);
         }
     }
