@@ -120,6 +120,15 @@ public class LocalDataAccessTests : IDisposable
         }
     }
 
+    [Fact]
+    public void AQuestionStoredAsTheEditorsFreeTextTypeIsReadBackAsFreeText()
+    {
+        // 273's editor stores a free text question's type as 2, which 265's free text check compares with FreeText.
+        Execute("UPDATE LayoutQuestions SET QuestionType = 2");
+        using (LocalDataAccess data = Open())
+            Assert.Equal(QuestionTypes.FreeText, Assert.Single(((AWindowset)data.GetWindowSet(7)).LayoutQuestions).QuestionType);
+    }
+
     /// <summary>Opens the database with product group 2, 'Retired', ended in 2001, tied by the given ProductGroupLinks rows.</summary>
     private LocalDataAccess OpenWithARetiredProductGroup(params string[] links)
     {
