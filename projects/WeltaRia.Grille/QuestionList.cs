@@ -82,5 +82,15 @@ namespace WeltaRia
         {
             ForEach(q => q.Visible = false);
         }
+
+        public void ShowAllQuestions()
+        {
+            ForEach(q => q.Visible = true);
+        }
+
+        public void LockAllQuestions(bool locked)
+        {
+            ForEach(q => q.Locked = locked);
+        }
     }
 }

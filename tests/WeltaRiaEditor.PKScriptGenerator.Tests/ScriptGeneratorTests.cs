@@ -142,6 +142,21 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         [Fact]
+        public void ALockRuleOnAQuestionGroupCompilesAndLocksTheGroupsQuestionsWhereItsConditionHolds()
+        {
+            RuleDefinition rule = HideColonialWhereWhite();
+            rule.ActionInformation.Action = SRActions.Lock;
+            rule.ActionInformation.TargetQuestion = new SimpleRuleQuestion { Type = SimpleRuleQuestionTypes.WindowQuestion, GroupID = rule.ConditionInformation.Source.GroupID, GroupName = "Options" };
+            var filter = CompiledFilter(WindowFilterScript(rule));
+            WeltaRia.AWindow white = Unit("White"), bronze = Unit("Bronze");
+            filter.WindowQuestionFiltering(white);
+            filter.WindowQuestionFiltering(bronze);
+
+            Assert.True(white.QuestionGroups["Options"].Questions["Grid"].Locked);
+            Assert.False(bronze.QuestionGroups["Options"].Questions["Grid"].Locked);
+        }
+
+        [Fact]
         public void AFilterRuleHoldsWhereItsOwnConditionOrItsOrConditionHolds()
         {
             var rule = HideColonialWhereWhite();
