@@ -137,7 +137,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         [Fact]
         public void ACredentialsServerHandsTheUserAndPasswordItSignsInWith()
         {
-            string serverID = "scheduler" + Guid.NewGuid().ToString("N");
+            string serverID = "Scheduler" + Guid.NewGuid().ToString("N");
             var server = System.Threading.Tasks.Task.Run(() => new TormeVex.Credentials.NamedPipesCredentialsExchangeServer()
                 .WriteData(serverID, new TormeVex.Credentials.UserInfo { UserName = "planner", Password = "secret" }, 10000));
             FormScheduler window;

@@ -14,7 +14,7 @@ namespace TormeVex.Credentials
         /// <summary>Connects to the server's pipe within the timeout (milliseconds) and reads one UserInfo; throws TimeoutException when no server answers.</summary>
         public UserInfo ReadData(string ServerID, int Timeout)
         {
-            using (NamedPipeClientStream oPipe = new NamedPipeClientStream(".", ServerID, PipeDirection.In))
+            using (NamedPipeClientStream oPipe = new NamedPipeClientStream(".", ServerID.ToLower(), PipeDirection.In))
             {
                 oPipe.Connect(Timeout);
                 using (BinaryReader oReader = new BinaryReader(oPipe, Encoding.UTF8))

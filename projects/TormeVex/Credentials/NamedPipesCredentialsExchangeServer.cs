@@ -8,6 +8,8 @@ namespace TormeVex.Credentials
     /// Hands credentials to a program it starts: that program is given the argument
     /// CommandLineParamName + server ID, and reads the user name and password from the named pipe
     /// of that ID (NamedPipesCredentialsExchangeClient), each a length-prefixed UTF-8 string.
+    /// The pipe's name is the ID lower-cased on both sides: Windows matches pipe names whatever
+    /// their case, and a reader may lower the ID (AlternateMPLoginProcessData); Mono's does not.
     /// </summary>
     public class NamedPipesCredentialsExchangeServer
     {
@@ -17,7 +19,7 @@ namespace TormeVex.Credentials
         /// <summary>Waits (up to the timeout, milliseconds) for the client of the pipe ServerID and writes the credentials to it.</summary>
         public void WriteData(string ServerID, UserInfo Credentials, int Timeout)
         {
-            using (NamedPipeServerStream oPipe = new NamedPipeServerStream(ServerID, PipeDirection.Out, 1, PipeTransmissionMode.Byte, PipeOptions.Asynchronous))
+            using (NamedPipeServerStream oPipe = new NamedPipeServerStream(ServerID.ToLower(), PipeDirection.Out, 1, PipeTransmissionMode.Byte, PipeOptions.Asynchronous))
             {
                 System.IAsyncResult oWait = oPipe.BeginWaitForConnection(null, null);
                 if (!oWait.AsyncWaitHandle.WaitOne(Timeout))
