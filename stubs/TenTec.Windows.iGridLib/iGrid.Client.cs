@@ -27,12 +27,30 @@ namespace TenTec.Windows.iGridLib
             get { return iGCol.Of(this, m_oGrid.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible).OrderBy(c => c.DisplayIndex).First()); }
         }
 
-        /// <summary>Sorts the rows (group rows are dropped) by the sort object's columns; a column of
-        /// sort type None is skipped, ByAuxValue ones sort by the cells' aux values.</summary>
+        /// <summary>Sorts the rows by the sort object's columns, within each group where the rows are
+        /// grouped (group rows and what they hide stay); a column of sort type None is skipped,
+        /// ByAuxValue ones sort by the cells' aux values.</summary>
         public void Sort()
         {
             OnBeforeContentsSorted();
-            IEnumerable<DataGridViewRow> rows = DataRows();
+            List<DataGridViewRow> rows = new List<DataGridViewRow>(), run = new List<DataGridViewRow>();
+            foreach (DataGridViewRow row in m_oGrid.Rows.Cast<DataGridViewRow>().Concat(new DataGridViewRow[] { null }))
+            {
+                if (row != null && !((iGRow)row.Tag).IsGroupRow)
+                {
+                    run.Add(row);
+                    continue;
+                }
+                rows.AddRange(Sorted(run));
+                run.Clear();
+                if (row != null)
+                    rows.Add(row);
+            }
+            SetRows(rows);
+        }
+
+        private IEnumerable<DataGridViewRow> Sorted(List<DataGridViewRow> rows)
+        {
             IOrderedEnumerable<DataGridViewRow> sorted = rows.OrderBy(r => 0);
             for (int i = 0; i < SortObject.Count; i++)
             {
@@ -43,7 +61,7 @@ namespace TenTec.Windows.iGridLib
                 Func<DataGridViewRow, object> key = r => col.SortType == iGSortType.ByAuxValue ? Cells[r.Index, col.Index].AuxValue : r.Cells[col.Index].Value;
                 sorted = item.SortOrder == iGSortOrder.Descending ? sorted.ThenByDescending(key, ValueComparer) : sorted.ThenBy(key, ValueComparer);
             }
-            SetRows(sorted.ToList());
+            return sorted.ToList();
         }
 
         /// <summary>

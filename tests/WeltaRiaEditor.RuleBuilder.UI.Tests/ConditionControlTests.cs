@@ -66,6 +66,19 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
         }
 
         [Fact]
+        public void AStoredRulesConditionsOpenUnderTheirCaseHeaderAfterTheFieldSort()
+        {
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.PriceModifier, GroupName = "Mulls", PriceModType = PriceModTypes.PerMull, ActionInformation = new PricingRuleAction(),
+                ConditionInformation = new SimpleRule { WindowLocation = StandardWindowLocations.LeftFlank } };
+            var form = new Forms.RuleDetailsForm(false, WeltaRiaEditor.Tests.EditorMemory.Editor());
+            form.Show();
+            form.SourceRuleDefinition = rule;
+            var grid = (iGrid)form.Controls.Find("iGridConditions", true).Single();
+
+            Assert.Equal(new[] { false, true }, grid.Rows.Cast<iGRow>().Select(row => row.Type == iGRowType.Data));
+        }
+
+        [Fact]
         public void AWindowLocationChosenInTheConditionsValueCellIsSavedAsThatLocation()
         {
             var rule = new RuleDefinition { RuleType = SimpleRuleTypes.PriceModifier, GroupName = "Mulls", PriceModType = PriceModTypes.PerMull, ActionInformation = new PricingRuleAction(),
