@@ -155,6 +155,31 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         [Fact]
+        public void TheStart_InBaseCampsTemporaryCopy_UpdatesTheClientFolderItsServiceXmlNames()
+        {
+            // The client folder holds the Autoloader's files; BaseCamp's service runs a copy of them, config
+            // included, from its ServiceTemp folder (here one in the web services' data folder), with service.xml beside it.
+            string copy = Path.Combine(m_sData, "ServiceTemp", "Client");
+            Directory.CreateDirectory(copy);
+            foreach (string file in Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory))
+                foreach (string folder in new[] { m_sRoot, copy })
+                    File.Copy(file, Path.Combine(folder, Path.GetFileName(file)));
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            int port = SoapService.FreePort();
+            Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
+            WriteConfig(port, " GlobalCacheLocation=\"" + Path.Combine(m_sRoot, "cache") + "\" WebHostingServer=\"http://127.0.0.1:" + port + "\"");
+            File.Copy(Path.Combine(m_sRoot, "autoloader.config"), Path.Combine(copy, "autoloader.config"), true);
+            File.WriteAllText(Path.Combine(copy, "service.xml"), "<ServiceSettings>\n  <Path>" + m_sRoot + "</Path>\n</ServiceSettings>");
+            using (StartWebServices(port, "new content", true, ""))
+            using (System.Diagnostics.Process autoloader = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo(Path.Combine(copy, "Autoloader.exe"), "demo secret BC 1 skipuserinteractionui") { WorkingDirectory = copy, UseShellExecute = false }))
+            {
+                autoloader.WaitForExit();
+                Assert.Equal((int)AutoLoaderCheckExistingRegistryReturnCode.Success, autoloader.ExitCode);
+            }
+            Assert.Equal("new content", File.ReadAllText(Path.Combine(m_sRoot, "Temp", "a.txt")));
+        }
+
+        [Fact]
         public void Run_WithManifestDebugFilesOn_WritesTheAutoloaderManifestBesideItsLibrary_AndDownloads()
         {
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
