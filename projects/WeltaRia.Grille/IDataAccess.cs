@@ -52,6 +52,14 @@ namespace WeltaRia.Data
         /// <summary>The attribute of a dimension table row for a width and height.</summary>
         string LookupDimAttr(string Code, string Group, float Width, float Height, ref PricingReturnCodes ReturnCode);
 
+        /// <summary>The generated PK scripts' lookups: a lookup or limitation table's attribute for a width and height, the quote's effective date, a product group's and a client grouping's test.</summary>
+        string LookupDimAttrBestFit(string Code, string Group, float Width, float Height, ref PricingReturnCodes ReturnCode);
+        string LookupLimitationDimAttr(string TableName, string GroupID, float Width, float Height, PricingReturnCodes ReturnCode, RoundFirst roundFirst);
+        string LookupLimitationDimAttr(string TableName, string GroupID, float Width, float Height, PricingReturnCodes ReturnCode, RoundFirst roundFirst, bool IsMessageNeedToTranslate);
+        System.DateTime EffectiveOrCurrentDate { get; }
+        bool ProductGroupApplies(int productGroupID);
+        bool IsClientInPKClientGrouping(int groupID);
+
         /// <summary>The value of an attribute row of a table.</summary>
         string LookupAttribute(string Attr1, string Attr2, string Attr3, string Group);
 

@@ -129,6 +129,22 @@ Public Class WindowGroupTests
             Return 0
         End Function
 
+        Public Function LookupDimAttrBestFit(ByVal Code As String, ByVal Group As String, ByVal Width As Single, ByVal Height As Single, ByRef ReturnCode As WeltaRia.Data.PricingReturnCodes) As String Implements WeltaRia.Data.IDataAccess.LookupDimAttrBestFit
+            Return ""
+        End Function
+        Public Function LookupLimitationDimAttr(ByVal TableName As String, ByVal GroupID As String, ByVal Width As Single, ByVal Height As Single, ByVal ReturnCode As WeltaRia.Data.PricingReturnCodes, ByVal roundFirst As WeltaRia.Data.RoundFirst) As String Implements WeltaRia.Data.IDataAccess.LookupLimitationDimAttr
+            Return ""
+        End Function
+        Public Function LookupLimitationDimAttr(ByVal TableName As String, ByVal GroupID As String, ByVal Width As Single, ByVal Height As Single, ByVal ReturnCode As WeltaRia.Data.PricingReturnCodes, ByVal roundFirst As WeltaRia.Data.RoundFirst, ByVal IsMessageNeedToTranslate As Boolean) As String Implements WeltaRia.Data.IDataAccess.LookupLimitationDimAttr
+            Return ""
+        End Function
+        Public ReadOnly Property EffectiveOrCurrentDate As Date = Date.Today Implements WeltaRia.Data.IDataAccess.EffectiveOrCurrentDate
+        Public Function ProductGroupApplies(ByVal productGroupID As Integer) As Boolean Implements WeltaRia.Data.IDataAccess.ProductGroupApplies
+            Return True
+        End Function
+        Public Function IsClientInPKClientGrouping(ByVal groupID As Integer) As Boolean Implements WeltaRia.Data.IDataAccess.IsClientInPKClientGrouping
+            Return False
+        End Function
         Public Function LookupDimAttr(ByVal Code As String, ByVal Group As String, ByVal Width As Single, ByVal Height As Single, ByRef ReturnCode As WeltaRia.Data.PricingReturnCodes) As String Implements WeltaRia.Data.IDataAccess.LookupDimAttr
             Return ""
         End Function

@@ -50,6 +50,12 @@ namespace WeltaRia.ZALRAZO.Tests
             public float LookupPricingAttr(string PriceCode, string PriceGroup, string Attr1, string Attr2) { return 0f; }
             public float LookupPricingAttr(string PriceCode, string PriceGroup, string Attr1, string Attr2, int priceBook) { return 0f; }
             public float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode, int priceBook) { return 0f; }
+            public string LookupDimAttrBestFit(string Code, string Group, float Width, float Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode) { return ""; }
+            public string LookupLimitationDimAttr(string TableName, string GroupID, float Width, float Height, WeltaRia.Data.PricingReturnCodes ReturnCode, WeltaRia.Data.RoundFirst roundFirst) { return ""; }
+            public string LookupLimitationDimAttr(string TableName, string GroupID, float Width, float Height, WeltaRia.Data.PricingReturnCodes ReturnCode, WeltaRia.Data.RoundFirst roundFirst, bool IsMessageNeedToTranslate) { return ""; }
+            public DateTime EffectiveOrCurrentDate { get { return DateTime.Today; } }
+            public bool ProductGroupApplies(int productGroupID) { return true; }
+            public bool IsClientInPKClientGrouping(int groupID) { return false; }
             public string LookupDimAttr(string Code, string Group, float Width, float Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode) { return ""; }
             public string LookupAttribute(string Attr1, string Attr2, string Attr3, string Group) { return ""; }
             public int GetLeadTimeCodeValue(string LeadTimeCode) { return 0; }

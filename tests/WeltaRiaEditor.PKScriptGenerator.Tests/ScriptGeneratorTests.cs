@@ -251,5 +251,41 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.Contains("The Script field is empty for the PKLibrary ID 105", messages);
             Assert.Empty(data.Scripts);
         }
+
+        [Fact]
+        public void ADimensionTableSettingRuleCompilesAndSetsItsQuestionToTheTablesValueForTheUnitsSize()
+        {
+            // A window setting rule (white direct sets) whose Grid text takes the Sizes table's value at the unit's size.
+            RuleDefinition rule = HideColonialWhereWhite();
+            rule.RuleType = SimpleRuleTypes.WindowQuestionSetting;
+            rule.ActionInformation.Action = SRActions.Set;
+            rule.ActionInformation.TargetQuestion.QuestionConditionType = QuestionConditionTypes.Text;
+            rule.ActionInformation.RuleLookupTableID = 3;
+            rule.ActionInformation.RuleLookup = new RuleLookup { Name = "Sizes", GroupID = 1, LookupType = RuleLookupTypes.Dimensional, CalcDimension = CustomCalculationDimensions.UnitSizes };
+            var data = new RulesInMemory();
+            data.Rules[SimpleRuleTypes.WindowQuestionSetting] = new RuleDefinitionList { rule };
+            var setting = CompiledFilter(Script(new SimpleRuleScriptGenerator(new GenerateScriptOptions(), (IEditorDataAccess)data.GetTransparentProxy()).GenerateWindowSettingScript(new Version(3, 5, 1020, 0))));
+
+            setting.DataAccess = (WeltaRia.Data.IDataAccess)new SizesTable().GetTransparentProxy();
+            WeltaRia.AWindow unit = Unit("White");
+            unit.Width = 35;
+            unit.Height = 45;
+
+            setting.WindowQuestionSetting(unit);
+
+            Assert.Equal("Sizes 1: 35 x 45", unit.QuestionGroups["Options"].Questions["Grid"].CurrentStringValue);
+        }
+
+        /// <summary>A data access whose dimension table's value at a size names the table, group and size it was asked for.</summary>
+        private class SizesTable : RealProxy
+        {
+            public SizesTable() : base(typeof(WeltaRia.Data.IDataAccess)) { }
+            public override IMessage Invoke(IMessage msg)
+            {
+                var call = (IMethodCallMessage)msg;
+                object result = call.MethodName == "LookupDimAttrBestFit" ? call.Args[0] + " " + call.Args[1] + ": " + call.Args[2] + " x " + call.Args[3] : null;
+                return new ReturnMessage(result, call.Args, call.ArgCount, call.LogicalCallContext, call);
+            }
+        }
     }
 }
