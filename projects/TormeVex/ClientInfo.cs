@@ -10,12 +10,7 @@ namespace TormeVex
     {
         private readonly string[] m_sExtraFields = new string[25];
 
-        /// <summary>The client's extra field number index (1 to 25).</summary>
-        public string get_ExtraField(int index)
-        {
-            return m_sExtraFields[index - 1];
-        }
-
+        /// <summary>Sets the client's extra field number index (1 to 25).</summary>
         public void set_ExtraField(int index, string value)
         {
             m_sExtraFields[index - 1] = value;
