@@ -106,18 +106,6 @@ namespace WeltaRia
             return oRet;
         }
 
-        public DrawingOffsetList SubSet(int OffsetTypeID)
-        {
-            return Where(o => o.OffsetTypeID == OffsetTypeID);
-        }
-
-        // Backend names are matched case-insensitively and ordinally. An offset with a null
-        // backend name throws here.
-        public DrawingOffsetList SubSet(string OffsetBackendName)
-        {
-            return Where(o => o.OffsetBackendName.Equals(OffsetBackendName, StringComparison.OrdinalIgnoreCase));
-        }
-
         // All five keys must match exactly. NotSpecified and NotSet are compared as ordinary
         // values, not as wildcards.
         public DrawingOffsetList SubSet(int SeriesID,
@@ -138,16 +126,6 @@ namespace WeltaRia
         public DrawingOffset FirstMatch(string OffsetBackendName)
         {
             return Find(o => o.OffsetBackendName.Equals(OffsetBackendName, StringComparison.OrdinalIgnoreCase));
-        }
-
-        /// <summary>
-        /// Same five-key match as the full SubSet, but returns only the first hit in list order, or
-        /// null when none matches.
-        /// </summary>
-        public DrawingOffset FirstMatchExact(int SeriesID,
-            ProductTypes PType, WindowTypes Shape, ProductTypes BasePType, ProductConfigurations PConf)
-        {
-            return Find(o => IsExactMatch(o, SeriesID, PType, Shape, BasePType, PConf));
         }
 
         private static bool IsExactMatch(DrawingOffset o, int SeriesID,

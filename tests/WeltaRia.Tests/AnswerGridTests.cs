@@ -49,9 +49,7 @@ public class AnswerGridTests
         DrawingOffsetList offsets = new DrawingOffsetList { casement, otherSeries, frame };
 
         Assert.Equal(new[] { casement, frame }, offsets.SubSet(5, ProductTypes.NotSpecified, WindowTypes.NotSet, ProductTypes.NotSpecified, ProductConfigurations.Standard));
-        Assert.Equal(new[] { casement, otherSeries }, offsets.SubSet("sashgap"));
         Assert.Same(frame, offsets.FirstMatch("FRAMEGAP"));
-        Assert.Null(offsets.FirstMatchExact(7, ProductTypes.NotSpecified, WindowTypes.NotSet, ProductTypes.NotSpecified, ProductConfigurations.Standard));
     }
 
     [Fact]
