@@ -5,12 +5,6 @@ namespace WeltaRia
     [System.Serializable]
     public partial class AnswerList : List<Answer> {
 
-        /// <summary>The answer of the integer ID; null when none has it.</summary>
-        public AnswerInt AnswerWithID(int id)
-        {
-            return (AnswerInt)Find(a => a is AnswerInt && ((AnswerInt)a).IntID == id);
-        }
-
         /// <summary>
         /// The answer of that backend name in any case; Nothing when there is none: the pieces name
         /// one answer in several cases (053's handle locations "... From Bottom Of Sash", which 261

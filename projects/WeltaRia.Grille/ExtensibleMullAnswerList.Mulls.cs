@@ -11,7 +11,7 @@ namespace WeltaRia
         }
 
         /// <summary>The answer of that integer ID; null when none has it.</summary>
-        public new ExtensibleMullAnswer AnswerWithID(int id)
+        public ExtensibleMullAnswer AnswerWithID(int id)
         {
             return (ExtensibleMullAnswer)Find(a => a is ExtensibleMullAnswer && ((ExtensibleMullAnswer)a).IntID == id);
         }
