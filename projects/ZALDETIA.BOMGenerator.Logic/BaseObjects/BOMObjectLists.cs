@@ -50,16 +50,6 @@ namespace ZALDETIA.BOMGenerator.Logic.BaseObjects
             return addIfExisting || !Contains(IDOf(value)) ? Add(value) : -1;
         }
 
-        public void Remove(T value)
-        {
-            List.Remove(value);
-        }
-
-        public void Insert(int index, T value)
-        {
-            List.Insert(index, value);
-        }
-
         public bool Contains(T value)
         {
             return List.Contains(value);
