@@ -217,6 +217,27 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         [Fact]
+        public void AnEntryDoorGroupRuleWrittenIntoTheWindowFilterEntryCompilesAndSetsTheUnitsGroupWhereItsConditionHolds()
+        {
+            var data = new RulesInMemory();
+            RuleDefinition rule = HideColonialWhereWhite();
+            rule.RuleType = rule.ConditionInformation.RuleType = SimpleRuleTypes.SwitchEntryDoorGroup;
+            rule.ActionInformation = new EntryDoorRuleAction { RuleActionID = 1, TargetEntryDoorGroupID = 7 };
+            data.Rules[SimpleRuleTypes.SwitchEntryDoorGroup] = new RuleDefinitionList { rule };
+            data.Scripts[105] = FilterHead + "End Class\n";
+            var messages = new List<string>();
+
+            Assert.True(WindowFilterEntry(data, messages).GenerateScript(null), string.Join(Environment.NewLine, messages));
+            var filter = Compiled(data.Scripts[105]);
+            WeltaRia.AWindow white = Unit("White"), bronze = Unit("Bronze");
+            filter.SetEntryDoorGroupID(white);
+            filter.SetEntryDoorGroupID(bronze);
+
+            Assert.Equal(7, white.EntryDoorGroupID);
+            Assert.Equal(0, bronze.EntryDoorGroupID);
+        }
+
+        [Fact]
         public void AShowRuleOfAPKThatKeepsTheQAScriptHistoryCompilesAndShowsItsAnswerWhereItsConditionHolds()
         {
             // From standard PK 1019.1 the generator logs each answer shown or hidden in the Q&A script history.

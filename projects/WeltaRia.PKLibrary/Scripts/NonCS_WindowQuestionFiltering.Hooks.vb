@@ -30,6 +30,10 @@ Partial Public MustInherit Class NonCS_WindowQuestionFiltering
     Public Overridable Sub AfterWindowsetFillWindows(ByVal SourceWindowset As AWindowset)
     End Sub
 
+    ''' <summary>The unit's entry door group, which the PK's generated entry door group rules set.</summary>
+    Public Overridable Sub SetEntryDoorGroupID(ByVal SourceWindow As AWindow)
+    End Sub
+
     ''' <summary>Whether the window's answers may be accepted; a PK refuses those its rules do not allow.</summary>
     Public Overridable Function WindowQuestionValidation(ByVal SourceWindow As AWindow) As Boolean
         Return True
