@@ -81,6 +81,38 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.Equal("", bom.GetPartValue(Unit("Bronze"), 3, 12));
         }
 
+        [Fact]
+        public void ExclusionRulesWithACustomConditionCompileAndExcludeThePartWhereThePKsConditionHolds()
+        {
+            var data = new ScriptGeneratorTests.RulesInMemory { StandardPKVersion = "3.5.1020.0" };
+            foreach (SimpleRuleTypes type in new[] { SimpleRuleTypes.WindowPartExclusion, SimpleRuleTypes.WrappingPartExclusion, SimpleRuleTypes.MullPartExclusion })
+            {
+                RuleDefinition rule = PartRuleWhereWhite(9, type, SRActions.Hide);
+                rule.ConditionInformation.CustomConditionFunction = new CustomFunction(5, "IsTall", CustomFunctionTypes.CustomCondition);
+                rule.ConditionInformation.ConditionTypes.CustomConditionCondition = ConditionTypes.Equal;
+                var exclusions = new RuleDefinitionList { rule };
+                exclusions.BOMTargetID = 12;
+                data.BomRules[type] = new List<RuleDefinitionList> { exclusions };
+            }
+            data.Scripts[140] = "Imports WeltaRia\nImports TormeVex\nImports WeltaRia.PKLibrary\nPublic Class GeneratedScript_BillOfMaterials\n    Inherits NonCS_BillOfMaterials\nEnd Class\n";
+            // The PK's own class over the generated one, as 268's BillOfMaterials, answering the window's custom condition.
+            const string pk = "Public Class BillOfMaterials\n    Inherits GeneratedScript_BillOfMaterials\n"
+                + "    Protected Overrides Function CustomCondition(FunctionName As String, Params As CustomWindowBOMExclusionConditionParam) As Boolean\n"
+                + "        Return FunctionName = \"IsTall\" AndAlso Params.SourceWindow.EntryDoorGroupID = 0\n    End Function\nEnd Class\n";
+            var messages = new List<string>();
+            var generator = new ScriptGenerator(new GenerateScriptOptions { GenerateAllBOM = true }, (WeltaRiaEditor.Data.IEditorDataAccess)data.GetTransparentProxy());
+            generator.StatusMessage += (caller, args) => messages.Add(args.Message);
+
+            Assert.True(generator.GenerateScript(null), string.Join(Environment.NewLine, messages));
+            var bom = (WeltaRia.PKLibrary.NonCS_BillOfMaterials)Activator.CreateInstance(Assembly.LoadFile(ScriptGeneratorTests.CompiledLibrary(data.Scripts[140] + pk, "PKSample", "PKSampleBOMCustomExclusions")).GetType("PKSample.BillOfMaterials"));
+            WeltaRia.AWindow low = Unit("White");
+            low.EntryDoorGroupID = 1;
+
+            Assert.False(bom.CSAssemblyPartFiltering(Unit("White"), 3, 12));
+            Assert.True(bom.CSAssemblyPartFiltering(low, 3, 12));
+            Assert.True(bom.CSAssemblyPartFiltering(Unit("Bronze"), 3, 12));
+        }
+
         /// <summary>A data access whose attribute table of group 4 holds "10".</summary>
         private class SillTable : System.Runtime.Remoting.Proxies.RealProxy
         {

@@ -46,11 +46,27 @@ Public MustInherit Class NonCS_BillOfMaterials
     ''' <summary>The window whose BOM an exclusion condition is evaluated for.</summary>
     Public Class CustomWindowBOMExclusionConditionParam
         Public Property SourceWindow As AWindow
+        Public Sub New(ByVal SourceWindow As AWindow)
+            Me.SourceWindow = SourceWindow
+        End Sub
     End Class
 
     ''' <summary>The wrapping (its common) whose BOM an exclusion condition is evaluated for.</summary>
     Public Class CustomWrappingBOMExclusionConditionParam
         Public Property SourceCommon As AVSACommon
+        Public Sub New(ByVal SourceCommon As AVSACommon)
+            Me.SourceCommon = SourceCommon
+        End Sub
+    End Class
+
+    ''' <summary>The mull, in its common, whose BOM an exclusion condition is evaluated for.</summary>
+    Public Class CustomMullBOMExclusionConditionParam
+        Inherits CustomWrappingBOMExclusionConditionParam
+        Public Property SourceMull As Mull
+        Public Sub New(ByVal SourceMull As Mull, ByVal SourceCommon As AVSACommon)
+            MyBase.New(SourceCommon)
+            Me.SourceMull = SourceMull
+        End Sub
     End Class
 
     ''' <summary>What a value rule of a standard PK 3.5.1015 and later sets when it works on a value not yet set: the rule's ID ({0}) and what it did ({1}), as the generator writes it inline for earlier PKs.</summary>
