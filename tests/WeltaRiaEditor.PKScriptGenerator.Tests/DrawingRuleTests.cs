@@ -41,6 +41,57 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.Null(info.ParametricName);
         }
 
+        /// <summary>The drawing entry (150) the orchestrator writes of these rules for that standard PK version, compiled as the PK library's.</summary>
+        private static WeltaRia.PKLibrary.NonCS_DrawingLogic DrawingEntry(string standardPKVersion, Action<ScriptGeneratorTests.RulesInMemory> rules)
+        {
+            var data = new ScriptGeneratorTests.RulesInMemory { StandardPKVersion = standardPKVersion };
+            rules(data);
+            var messages = new List<string>();
+            var generator = new ScriptGenerator(new GenerateScriptOptions { GenerateAllDrawing = true }, (WeltaRiaEditor.Data.IEditorDataAccess)data.GetTransparentProxy());
+            generator.StatusMessage += (caller, args) => messages.Add(args.Message);
+            Assert.True(generator.GenerateScript(null), string.Join(Environment.NewLine, messages));
+            string library = ScriptGeneratorTests.CompiledLibrary(data.Scripts[150], "WeltaRia.PKLibrary", "PK150" + Guid.NewGuid().ToString("N"));
+            return (WeltaRia.PKLibrary.NonCS_DrawingLogic)Activator.CreateInstance(Assembly.LoadFile(library).GetType("WeltaRia.PKLibrary.GeneratedScript_Drawing"));
+        }
+
+        private static RuleDefinition WhereWhite(SimpleRuleTypes type, ActionInformation action)
+        {
+            var rule = Call<RuleDefinition>("HideColonialWhereWhite");
+            rule.RuleType = rule.ConditionInformation.RuleType = type;
+            rule.ActionInformation = action;
+            return rule;
+        }
+
+        [Fact]
+        public void AnEntryDoorGlassImageLocationRuleCompilesIntoTheDrawingEntryAndDrawsTheGlassBehindTheSlabWhereItsConditionHolds()
+        {
+            var drawing = DrawingEntry("1038.0.0.0", data => data.Rules[SimpleRuleTypes.GlassImageLocation] = new RuleDefinitionList {
+                WhereWhite(SimpleRuleTypes.GlassImageLocation, new EntryDoorRuleAction { RuleActionID = 1, GlassLocation = GlassImageLocation.BottomGA }) });
+
+            Assert.True(drawing.DrawGlassImageBehindSlab(Call<AWindow>("Unit", "White")));
+            Assert.False(drawing.DrawGlassImageBehindSlab(Call<AWindow>("Unit", "Bronze")));
+        }
+
+        [Fact]
+        public void AParameterRuleOfAnEarlierStandardPKCompilesAndSetsItsParameterWhenTheUnitIsDrawn()
+        {
+            var drawing = DrawingEntry("3.5.1020.0", data =>
+            {
+                var label = new DrawingParametricParameter { BackendName = "Label", ValueType = ParametricParameterValueTypes.String };
+                var rules = new RuleDefinitionList { WhereWhite(SimpleRuleTypes.SetDrawingParameterValue, new SetParameterValueDrawingRuleAction { RuleActionID = 1, DrawingParameter = label, StringValue = "Oak" }) };
+                rules.DrawingParametricName = "Casement";
+                data.BomRules[SimpleRuleTypes.Drawing] = new List<RuleDefinitionList> { rules };
+            });
+            var white = new WeltaRia.PKLibrary.DrawingInformation { ParametricName = "Casement" };
+            var bronze = new WeltaRia.PKLibrary.DrawingInformation { ParametricName = "Casement" };
+
+            drawing.GetParameters(Call<AWindow>("Unit", "White"), ref white, 0);
+            drawing.GetParameters(Call<AWindow>("Unit", "Bronze"), ref bronze, 0);
+
+            Assert.Equal("Oak", white.Parameters.GetStringValue("Label"));
+            Assert.False(bronze.Parameters.Contains("Label"));
+        }
+
         [Fact]
         public void TheDrawingEntryOfAStandardPKVersionOfFivePartsInTheVisualizationRangeTakesTheDetailDrawingID()
         {

@@ -21,6 +21,12 @@ namespace WeltaRia.PKLibrary
                 drawingInfo.Parameters.SetValue("Operation", drawingInfo.Operation);
         }
 
+        /// <summary>Whether an entry door's glass image is drawn behind its slab, which the PK's generated glass image location rules set.</summary>
+        public virtual bool DrawGlassImageBehindSlab(AWindow SourceWindow)
+        {
+            return false;
+        }
+
         /// <summary>Whether the unit is drawn; a PK's drawing restricts it.</summary>
         public virtual bool ValidForDrawing(AWindow window)
         {

@@ -12,8 +12,14 @@ namespace WeltaRia.PKLibrary
             DrawingInfo.Shape = SourceWindow.Shape;
         }
 
-        /// <summary>The standard parameters the unit's parametric is drawn with, which a PK's rules then set.</summary>
+        /// <summary>The standard parameters the unit's parametric is drawn with, which a PK's rules then set (by detail drawing from standard PK 1035.2.1.114).</summary>
         public virtual void GetParameters(AWindow SourceWindow, ref DrawingInformation DrawingInfo, int DetailDrawingID)
+        {
+            GetParameters(SourceWindow, ref DrawingInfo);
+        }
+
+        /// <summary>The form an earlier standard PK's drawing script overrides.</summary>
+        public virtual void GetParameters(AWindow SourceWindow, ref DrawingInformation DrawingInfo)
         {
             if (DrawingInfo.Parameters == null)
                 DrawingInfo.Parameters = new ParametricParameterList();
