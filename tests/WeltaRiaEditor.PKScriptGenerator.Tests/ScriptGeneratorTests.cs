@@ -238,6 +238,45 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         [Fact]
+        public void GrilleAppAndWrappingSettingRulesCompileIntoTheirEntriesAndSetTheDefaultAnswerWhereTheUnitsConditionHolds()
+        {
+            var data = new RulesInMemory();
+            foreach (var type in new[] { SimpleRuleTypes.GrilleAppQASetting, SimpleRuleTypes.WrappingQASetting })
+            {
+                RuleDefinition rule = HideColonialWhereWhite();
+                rule.RuleType = rule.ConditionInformation.RuleType = type;
+                rule.ActionInformation.Action = SRActions.SetDefaultAnswer;
+                rule.ActionInformation.TargetQuestion.Type = type == SimpleRuleTypes.GrilleAppQASetting ? SimpleRuleQuestionTypes.GrilleAppQuestion : SimpleRuleQuestionTypes.WrappingQuestion;
+                data.Rules[type] = new RuleDefinitionList { rule };
+            }
+            data.Scripts[105] = FilterHead + "End Class\n";
+            data.Scripts[110] = FilterHead.Replace("GeneratedScript_WindowQuestionFiltering", "GeneratedScript_WrappingQuestionFiltering") + "End Class\n";
+            var messages = new List<string>();
+            var generator = new ScriptGenerator(new GenerateScriptOptions { GenerateWindowGrilleQAFilters = true, GenerateWrapQAFilters = true }, (IEditorDataAccess)data.GetTransparentProxy());
+            generator.StatusMessage += (caller, args) => messages.Add(args.Message);
+
+            Assert.True(generator.GenerateScript(null), string.Join(Environment.NewLine, messages));
+            var filter = Compiled(data.Scripts[105]);
+            string wrapping = CompiledLibrary(data.Scripts[110], "PKSample", "PKSampleWrapping");
+            var wrapFilter = (WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering)Activator.CreateInstance(Assembly.LoadFile(wrapping).GetType("PKSample.GeneratedScript_WrappingQuestionFiltering"));
+            foreach (string color in new[] { "White", "Bronze" })
+            {
+                WeltaRia.AGrilleApp app = new WeltaRia.clsGrilleApp { window = Unit(color) };
+                app.Questions.Add(new WeltaRia.Question { BackendName = "Grid" });
+                WeltaRia.AVSAWrapping wrap = new WeltaRia.VSAWrapping();
+                wrap.Windows.Add(Unit(color));
+                var options = new WeltaRia.QuestionGroup { BackendName = "Options" };
+                options.Questions.Add(new WeltaRia.Question { BackendName = "Grid" });
+                wrap.QuestionGroups.Add(options);
+
+                Assert.True(filter.GrilleAppQuestionSetting(app));
+                Assert.True(wrapFilter.WrappingQuestionSetting(wrap));
+                Assert.Equal(color == "White" ? "Colonial" : null, app.Questions["Grid"].DefaultAnswer);
+                Assert.Equal(color == "White" ? "Colonial" : null, wrap.QuestionGroups["Options"].Questions["Grid"].DefaultAnswer);
+            }
+        }
+
+        [Fact]
         public void AShowRuleOfAPKThatKeepsTheQAScriptHistoryCompilesAndShowsItsAnswerWhereItsConditionHolds()
         {
             // From standard PK 1019.1 the generator logs each answer shown or hidden in the Q&A script history.

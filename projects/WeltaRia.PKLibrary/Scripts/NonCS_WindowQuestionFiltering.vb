@@ -45,6 +45,12 @@ Partial Public MustInherit Class NonCS_WindowQuestionFiltering
     Public Overridable Function WindowQuestionSetting(ByVal SourceWindow As AWindow) As Boolean
         Return True
     End Function
+    Public Overridable Function GrilleAppQuestionSetting(ByVal SourceGA As AGrilleApp) As Boolean
+        Return True
+    End Function
+    Public Overridable Function WrappingQuestionSetting(ByVal SourceWrap As AVSAWrapping) As Boolean
+        Return True
+    End Function
     Public Overridable Sub GrilleAppAndPatternFiltering(ByVal SourceWindow As AWindow)
     End Sub
     Public Overridable Sub GrilleAppQuestionFiltering(ByVal SourceGA As AGrilleApp)
