@@ -402,6 +402,20 @@ namespace WeltaRia
             return windows;
         }
 
+        /// <summary>
+        /// Fills the list with the unit's glass, as the generated rules read a glass question or size from its first:
+        /// the window's own; from its main unit where FromMainWindow (a sub-unit whose conditions use the unit's grilles),
+        /// and with that unit's sub-units' glass where IncludeSubUnits.
+        /// </summary>
+        public void GetGlassObjects(List<Glass> GlassList, bool FromMainWindow, bool IncludeSubUnits)
+        {
+            AWindow unit = FromMainWindow ? GetMainWindow() : this;
+            GlassList.AddRange(unit.glass);
+            if (IncludeSubUnits)
+                foreach (AWindow subUnit in unit.SubUnits.GetAllSubUnits())
+                    GlassList.AddRange(subUnit.glass);
+        }
+
         /// <summary>The unit's sub-units whose names contain the text.</summary>
         public WindowList FindSubUnits(string NameContains)
         {

@@ -178,6 +178,27 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         [Fact]
+        public void AFilterRuleOnTheUnitsGlassCompilesAndHoldsWhereItsGlassAnswers()
+        {
+            var rule = HideColonialWhereWhite();
+            rule.ConditionInformation.Source = new SimpleRuleQuestion { Type = SimpleRuleQuestionTypes.Complete_Window_Glass_Name, GroupName = "GPQA", QuestionName = "Coating", QuestionID = Guid.NewGuid(), QuestionConditionType = QuestionConditionTypes.MultiChoiceAnswer, AnswerName = "LowE" };
+            var filter = CompiledFilter(WindowFilterScript(rule));
+            WeltaRia.AWindow lowE = Unit("White"), clear = Unit("White");
+            foreach (var (unit, coating) in new[] { (lowE, "LowE"), (clear, "Clear") })
+            {
+                var glass = new WeltaRia.Glass(1);
+                glass.Questions.Add(new WeltaRia.Question { BackendName = "Coating", CurrentAnswer = new WeltaRia.Answer { BackendName = coating } });
+                unit.glass.Add(glass);
+            }
+
+            filter.WindowQuestionFiltering(lowE);
+            filter.WindowQuestionFiltering(clear);
+
+            Assert.False(lowE.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+            Assert.True(clear.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+        }
+
+        [Fact]
         public void AFilterRuleWithoutATargetQuestionIsRefusedByItsID()
         {
             var rule = HideColonialWhereWhite();
