@@ -178,6 +178,27 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         [Fact]
+        public void AFilterRuleOnTheUnitsGlassCompilesAndHoldsWhereItsGlassAnswers()
+        {
+            var rule = HideColonialWhereWhite();
+            rule.ConditionInformation.Source = new SimpleRuleQuestion { Type = SimpleRuleQuestionTypes.Complete_Window_Glass_Name, GroupName = "GPQA", QuestionName = "Coating", QuestionID = Guid.NewGuid(), QuestionConditionType = QuestionConditionTypes.MultiChoiceAnswer, AnswerName = "LowE" };
+            var filter = CompiledFilter(WindowFilterScript(rule));
+            WeltaRia.AWindow lowE = Unit("White"), clear = Unit("White");
+            foreach (var (unit, coating) in new[] { (lowE, "LowE"), (clear, "Clear") })
+            {
+                var glass = new WeltaRia.Glass(1);
+                glass.Questions.Add(new WeltaRia.Question { BackendName = "Coating", CurrentAnswer = new WeltaRia.Answer { BackendName = coating } });
+                unit.glass.Add(glass);
+            }
+
+            filter.WindowQuestionFiltering(lowE);
+            filter.WindowQuestionFiltering(clear);
+
+            Assert.False(lowE.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+            Assert.True(clear.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
+        }
+
+        [Fact]
         public void AFilterRuleWithoutATargetQuestionIsRefusedByItsID()
         {
             var rule = HideColonialWhereWhite();
@@ -214,6 +235,66 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.True(bronze.QuestionGroups["Options"].Questions["Grid"].Answers["Colonial"].Visible);
             Assert.DoesNotContain("EarlierRun", data.Scripts[105]);
             Assert.Contains("Public Overrides Sub GrilleAppQuestionFiltering", data.Scripts[105]);
+        }
+
+        [Fact]
+        public void AnEntryDoorGroupRuleWrittenIntoTheWindowFilterEntryCompilesAndSetsTheUnitsGroupWhereItsConditionHolds()
+        {
+            var data = new RulesInMemory();
+            RuleDefinition rule = HideColonialWhereWhite();
+            rule.RuleType = rule.ConditionInformation.RuleType = SimpleRuleTypes.SwitchEntryDoorGroup;
+            rule.ActionInformation = new EntryDoorRuleAction { RuleActionID = 1, TargetEntryDoorGroupID = 7 };
+            data.Rules[SimpleRuleTypes.SwitchEntryDoorGroup] = new RuleDefinitionList { rule };
+            data.Scripts[105] = FilterHead + "End Class\n";
+            var messages = new List<string>();
+
+            Assert.True(WindowFilterEntry(data, messages).GenerateScript(null), string.Join(Environment.NewLine, messages));
+            var filter = Compiled(data.Scripts[105]);
+            WeltaRia.AWindow white = Unit("White"), bronze = Unit("Bronze");
+            filter.SetEntryDoorGroupID(white);
+            filter.SetEntryDoorGroupID(bronze);
+
+            Assert.Equal(7, white.EntryDoorGroupID);
+            Assert.Equal(0, bronze.EntryDoorGroupID);
+        }
+
+        [Fact]
+        public void GrilleAppAndWrappingSettingRulesCompileIntoTheirEntriesAndSetTheDefaultAnswerWhereTheUnitsConditionHolds()
+        {
+            var data = new RulesInMemory();
+            foreach (var type in new[] { SimpleRuleTypes.GrilleAppQASetting, SimpleRuleTypes.WrappingQASetting })
+            {
+                RuleDefinition rule = HideColonialWhereWhite();
+                rule.RuleType = rule.ConditionInformation.RuleType = type;
+                rule.ActionInformation.Action = SRActions.SetDefaultAnswer;
+                rule.ActionInformation.TargetQuestion.Type = type == SimpleRuleTypes.GrilleAppQASetting ? SimpleRuleQuestionTypes.GrilleAppQuestion : SimpleRuleQuestionTypes.WrappingQuestion;
+                data.Rules[type] = new RuleDefinitionList { rule };
+            }
+            data.Scripts[105] = FilterHead + "End Class\n";
+            data.Scripts[110] = FilterHead.Replace("GeneratedScript_WindowQuestionFiltering", "GeneratedScript_WrappingQuestionFiltering") + "End Class\n";
+            var messages = new List<string>();
+            var generator = new ScriptGenerator(new GenerateScriptOptions { GenerateWindowGrilleQAFilters = true, GenerateWrapQAFilters = true }, (IEditorDataAccess)data.GetTransparentProxy());
+            generator.StatusMessage += (caller, args) => messages.Add(args.Message);
+
+            Assert.True(generator.GenerateScript(null), string.Join(Environment.NewLine, messages));
+            var filter = Compiled(data.Scripts[105]);
+            string wrapping = CompiledLibrary(data.Scripts[110], "PKSample", "PKSampleWrapping");
+            var wrapFilter = (WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering)Activator.CreateInstance(Assembly.LoadFile(wrapping).GetType("PKSample.GeneratedScript_WrappingQuestionFiltering"));
+            foreach (string color in new[] { "White", "Bronze" })
+            {
+                WeltaRia.AGrilleApp app = new WeltaRia.clsGrilleApp { window = Unit(color) };
+                app.Questions.Add(new WeltaRia.Question { BackendName = "Grid" });
+                WeltaRia.AVSAWrapping wrap = new WeltaRia.VSAWrapping();
+                wrap.Windows.Add(Unit(color));
+                var options = new WeltaRia.QuestionGroup { BackendName = "Options" };
+                options.Questions.Add(new WeltaRia.Question { BackendName = "Grid" });
+                wrap.QuestionGroups.Add(options);
+
+                Assert.True(filter.GrilleAppQuestionSetting(app));
+                Assert.True(wrapFilter.WrappingQuestionSetting(wrap));
+                Assert.Equal(color == "White" ? "Colonial" : null, app.Questions["Grid"].DefaultAnswer);
+                Assert.Equal(color == "White" ? "Colonial" : null, wrap.QuestionGroups["Options"].Questions["Grid"].DefaultAnswer);
+            }
         }
 
         [Fact]
