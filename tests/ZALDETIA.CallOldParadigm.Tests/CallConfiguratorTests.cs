@@ -280,6 +280,51 @@ namespace ZALDETIA.CallOldParadigm.Tests
             }
         }
 
+        /// <summary>A service order's line re-priced with EditServiceLinesWithOriginalPK takes its service charge from the latest PK (016's AcquireDataFromLatestPK).</summary>
+        [Fact]
+        public void AServiceOrdersRepricedLineTakesItsServiceChargeFromTheLatestPK()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "callconfigurator" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+            Directory.CreateDirectory(folder);
+            string pkRoot = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK101"), pk102Root = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PK102");
+            try
+            {
+                CallConfigurator callConfigurator = ConfiguratorOverABrand(folder, pkRoot);
+                CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
+                Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
+                TormeVex.Quotation.clsLineItemMaster line = parameters.LineItemMaster;
+
+                // PK 102: the same brand database and classes, with the window set's service charge setting.
+                string pk102 = Path.Combine(pk102Root, "pk102");
+                foreach (string file in Directory.GetFiles(Path.Combine(pkRoot, "pk101"), "*", SearchOption.AllDirectories))
+                {
+                    string copy = pk102 + file.Substring(Path.Combine(pkRoot, "pk101").Length);
+                    Directory.CreateDirectory(Path.GetDirectoryName(copy));
+                    File.Copy(file, copy);
+                }
+                clsDataAccess localData = new clsDataAccess(BrandDatabaseType.SqlLite, folder + "BrabeRen.db3", folder, Guid.Empty, new LocalDataAccessConfiguration(), new CacheOptions());
+                ExecuteWith(localData.GetDBConnection(), new object[] { "@VersionID", Guid.NewGuid().ToString() },
+                    "INSERT INTO Versions SELECT @VersionID, ConfiguratorID, 102, IncrementalPKType, 'PK102', LocalDataAccessType, CompiledPKDLLType FROM Versions",
+                    "INSERT INTO BrandVersions VALUES (0, 102, 0, 102)");
+                ExecuteWith(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pk102, "ParadigmPlus.db3")), new object[] { "@ID", Guid.NewGuid().ToString(), "@WSID", 7, "@Name", "ServiceCharge", "@Value", 25 },
+                    "INSERT INTO WindowSetSystemSettings VALUES (@ID, @WSID, @Name, @Value)");
+
+                File.WriteAllText(folder + "BraberenIP.config", "<config><settings EditServiceLinesWithOriginalPK=\"True\" /></config>");
+                TormeVex.Quotation.clsQuotation serviceOrder = new TormeVex.Quotation.clsQuotation { ChildType = TormeVex.Quotation.ChildQuoteTypes.ServiceOrder };
+                callConfigurator = new CallConfigurator(localData.GetNewestVersion(line.ConfiguratorID), null, localData, new clsApplicationConfiguration(folder), Guid.Empty, serviceOrder, null);
+                string lockXml = null;
+                Assert.True(callConfigurator.UpdatePrice(ref line, false, false, false, ref lockXml), lockXml);
+                Assert.Equal(25, line.LineItems[0].ServiceCharge);
+            }
+            finally
+            {
+                System.Data.SQLite.SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+                foreach (string root in new[] { pkRoot, pk102Root })
+                    if (Directory.Exists(root)) Directory.Delete(root, true);
+            }
+        }
+
         [Fact]
         public void TheBOMOfALineOfAVersionNotOnThisMachineIsMadeOnTheCallersVersion()
         {
@@ -430,12 +475,13 @@ namespace ZALDETIA.CallOldParadigm.Tests
             File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WindowGroup.dll"), Path.Combine(pkFolder, "windowgroup", "WindowGroup.dll"));
             // Its PK library 220, which draws each window (the build's reads the brand database over OleDb, which Mono lacks).
             CompilePK(Path.Combine(pkFolder, "library", "PK220.dll"), "namespace WeltaRia.PKLibrary { public class WindowDrawing : WeltaRia.AVSAPKLibrary { public void WindowDrawMe(WeltaRia.AWindow window) { } } }");
-            // The brand's unit: its wrapping class, and its common's description and price rules over the unit's window.
+            // The brand's unit: its wrapping class, and its common's description and price rules over the unit's window (and its window set's service charge setting).
             CompilePK(Path.Combine(pkFolder, "wrap", "WRAP1.dll"), "namespace WeltaRia.Wrapping { public class WRAP1 : WeltaRia.AVSAWrapping { } }");
             CompilePK(Path.Combine(pkFolder, "common", "Common.dll"), "namespace WeltaRia.Common { public class Common : WeltaRia.AVSACommon { " +
                 "WeltaRia.Answer Color { get { return ((WeltaRia.AWindow)Windows[0]).QuestionGroups.FindQuestion(\"COLOR\").CurrentAnswer; } } " +
                 "public override void GenerateDescriptions() { ShortDescription = \"Double Hung, \" + Color.DisplayName; PKNotes = CommentRoomField; } " +
-                "public override void Pricing() { PricingModifiers.Clear(); PricingModifiers.Add(new TormeVex.NameValue.clsNameValueVisible(\"Base\", (100 + Color.FloatValue).ToString(), true)); } } }");
+                "public override void Pricing() { PricingModifiers.Clear(); PricingModifiers.Add(new TormeVex.NameValue.clsNameValueVisible(\"Base\", (100 + Color.FloatValue).ToString(), true)); " +
+                "foreach (WeltaRia.AWindowset set in WindowSets) foreach (WeltaRia.SystemSetting setting in set.SystemSettings ?? new WeltaRia.SystemSettingList()) if (setting.Name == \"ServiceCharge\") ServiceCharge = setting.Value; } } }");
 
             return new CallConfigurator(newest, null, localData, null, Guid.Empty, null, null);
         }

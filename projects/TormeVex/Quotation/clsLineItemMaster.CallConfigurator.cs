@@ -53,12 +53,15 @@ namespace TormeVex.Quotation
             OriginalLineItemMasterID = LineItemMasterID;
         }
 
-        /// <summary>Copies the service data of the same line items (by ID) from another copy of this line.</summary>
+        /// <summary>
+        /// Copies the service data of the same line items from another copy of this line, by number: 016's
+        /// re-pricing on the latest PK gives the copy new line item IDs and keeps its numbers.
+        /// </summary>
         public void SyncServiceData(clsLineItemMaster source)
         {
             foreach (clsLineItem item in GetAllLineItems())
             {
-                clsLineItem other = source.GetAllLineItems().Find(candidate => candidate.LineItemID == item.LineItemID);
+                clsLineItem other = source.GetAllLineItems().Find(candidate => candidate.Number == item.Number);
                 if (other == null)
                     continue;
                 item.CanHaveServiceCharge = other.CanHaveServiceCharge;
