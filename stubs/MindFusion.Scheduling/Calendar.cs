@@ -124,7 +124,14 @@ namespace MindFusion.Scheduling.WinForms
         public Selection Selection { get; private set; }
         public MonthRangeSettings MonthRangeSettings { get; private set; }
         public ItemSettings ItemSettings { get; private set; }
-        public DateTimeFormatInfo DateTimeFormat { get; set; }
+        private DateTimeFormatInfo m_oDateTimeFormat;
+
+        /// <summary>The month and day names drawn; a null (the work calendar's resources hold none) keeps the current culture's.</summary>
+        public DateTimeFormatInfo DateTimeFormat
+        {
+            get { return m_oDateTimeFormat; }
+            set { m_oDateTimeFormat = value ?? CultureInfo.CurrentCulture.DateTimeFormat; }
+        }
         public DateTime CurrentTime { get; set; }
         public DateTime EndDate { get; set; }
         public bool ShowToolTips { get; set; }

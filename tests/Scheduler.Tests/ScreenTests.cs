@@ -523,6 +523,18 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void TheWorkCalendarDrawsItsMonthWithTheCurrentCulturesNames()
+        {
+            // Its designer sets the calendar's date format from resources that hold none.
+            using (Form calendarForm = (Form)m_oWindow.OpenScreen("Schedules/Work Calendar"))
+            using (Bitmap bitmap = new Bitmap(calendarForm.Width, calendarForm.Height))
+            {
+                Calendar month = Find<Calendar>(calendarForm, "mfMonth");
+                month.DrawToBitmap(bitmap, new Rectangle(Point.Empty, month.Size));
+            }
+        }
+
+        [Fact]
         public void TheWorkCalendarMarksTheMonthsExcludedDaysAndExcludesTheChosenWeekDaysForASchedule()
         {
             DateTime first = new DateTime(DateTime.Today.Year, DateTime.Today.Month, 1);
