@@ -247,7 +247,7 @@ namespace ZALDETIA.CallOldParadigm.Tests
             }
         }
 
-        /// <summary>A copied line run through its configurator (016's UpdateLIMForCopy, as a quote's copy updates its lines) keeps the copy's own line item IDs, not its source's, and its unit's saved group name.</summary>
+        /// <summary>A copied line run through its configurator (016's UpdateLIMForCopy, as a quote's copy updates its lines) keeps the copy's own line item IDs, not its source's, and its unit's saved group name, product code and special order flags.</summary>
         [Fact]
         public void ACopiedLineUpdatedForTheCopyKeepsNewLineItemIDsAndItsUnitsGroupNameAndSpecialOrderMark()
         {
@@ -261,16 +261,17 @@ namespace ZALDETIA.CallOldParadigm.Tests
                 Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
                 Guid source = parameters.LineItemMaster.LineItems[0].LineItemID;
                 WeltaRia.CallConfiguratorCopyParams copy = new WeltaRia.CallConfiguratorCopyParams { LineItemMaster = parameters.LineItemMaster.SmartClone(2) };
-                // The unit's group name and special order flags, as 112's save writes them after the unit's wrap ID.
+                // The unit's group name, product code and special order flags, as 112's save writes them after the unit's wrap ID.
                 copy.LineItemMaster.UnitConfiguration = System.Text.RegularExpressions.Regex.Replace(copy.LineItemMaster.UnitConfiguration,
-                    "(<windowgrouping>.*?<wrapid [^>]*/>)", "$1<groupname Value=\"Casements\" /><customprocess Value=\"True\" /><userselectedcustomprocess Value=\"True\" />",
+                    "(<windowgrouping>.*?<wrapid [^>]*/>)", "$1<groupname Value=\"Casements\" /><productcode Value=\"MC-2\" /><customprocess Value=\"True\" /><userselectedcustomprocess Value=\"True\" />",
                     System.Text.RegularExpressions.RegexOptions.Singleline);
 
                 Assert.True(callConfigurator.UpdateLIMForCopy(copy), copy.ErrorMessage);
                 Assert.Single(copy.LineItemMaster.LineItems);
                 Assert.NotEqual(source, copy.LineItemMaster.LineItems[0].LineItemID);
                 Assert.Contains("<groupname Value=\"Casements\" />", copy.LineItemMaster.UnitConfiguration);
-                Assert.Contains("<userselectedcustomprocess Value=\"True\" />", copy.LineItemMaster.UnitConfiguration);
+                Assert.Contains("<productcode Value=\"MC-2\" />", copy.LineItemMaster.UnitConfiguration);
+                Assert.Contains("<customprocess Value=\"True\" /><userselectedcustomprocess Value=\"True\" />", copy.LineItemMaster.UnitConfiguration);
             }
             finally
             {
