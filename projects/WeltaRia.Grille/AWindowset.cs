@@ -146,8 +146,18 @@ namespace WeltaRia
         public Mull TopMull { get { return TopMulls.Count > 0 ? TopMulls[0] : null; } }
         public Mull BottomMull { get { return BottomMulls.Count > 0 ? BottomMulls[0] : null; } }
 
-        /// <summary>The units by row and column.</summary>
-        public WindowGrid WindowsGrid { get; set; } = new WindowGrid();
+        /// <summary>The units by row and column: the window set's units at their grid positions, in the order of Windows.</summary>
+        public WindowGrid WindowsGrid
+        {
+            get
+            {
+                WindowGrid grid = new WindowGrid();
+                foreach (AWindow window in Windows)
+                    foreach (GridPosition position in window.GridPositions)
+                        grid.SetWindow(position, window);
+                return grid;
+            }
+        }
 
         /// <summary>The sub-units of all the window set's units.</summary>
         public WindowList SubUnits

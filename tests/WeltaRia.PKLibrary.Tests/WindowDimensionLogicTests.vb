@@ -112,5 +112,28 @@ Public Class WindowDimensionLogicTests
             Assert.Equal(31.0F, WeltaRia.PKLibrary.CSSharedFunctions.CustomValue("GetRoughOpeningWidth", Nothing, unit))
         End Using
     End Sub
+    <Fact>
+    Public Sub AStackThatNeitherGrowsNorKeepsItsHeightsSplitsTheSetHeightEvenlyBetweenItsUnits()
+        Dim logic = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "215", "WindowDimensionLogic", 0), WeltaRia.PKLibrary.NonCS_DimensionLogic)
+        Dim windowset As AWindowset = New Windowset With {.Name = "Double Hung"}
+        windowset.NumberHigh = 2
+        windowset.Height = 100
+        For row As Integer = 0 To 1
+            Dim unit As AWindow = New Window
+            unit.ParentWindowset = windowset
+            unit.GridPositions.Add(New GridPosition(row, 0))
+            unit.Dimensions = New DimensionList From {New Dimension With {.BackendName = "Frame Height"}}
+            windowset.Windows.Add(unit)
+        Next
+
+        ' Each unit's height is read from the set's grid by its index in Windows.
+        Dim startY As Single = 0
+        For Each unit As AWindow In windowset.Windows
+            logic.IncrementHeight_SyncStack(windowset, False, unit, startY)
+        Next
+
+        Assert.Equal(100.0F, startY)
+        Assert.Equal(50.0F, windowset.Windows(1).Dimensions("Frame Height").Value)
+    End Sub
 
 End Class
