@@ -21,7 +21,7 @@ namespace TenTec.Windows.iGridLib
         public iGScrollBar VScrollBar { get; } = new iGScrollBar();
 
         /// <summary>The table's columns (a check box column for a boolean one, else text, keyed and
-        /// headed by the column's name) and its rows, in place of the grid's own; no AfterCommitEdit
+        /// headed by the column's name) and its rows, each with its iGRow, in place of the grid's own; no AfterCommitEdit
         /// is raised.</summary>
         public void FillWithData(DataTable data)
         {
@@ -39,7 +39,10 @@ namespace TenTec.Windows.iGridLib
                     m_oGrid.Columns.Add(column);
                 }
                 foreach (DataRow row in data.Rows)
-                    m_oGrid.Rows.Add(row.ItemArray.Select(v => v == DBNull.Value ? null : v).ToArray());
+                {
+                    DataGridViewRow gridRow = m_oGrid.Rows[m_oGrid.Rows.Add(row.ItemArray.Select(v => v == DBNull.Value ? null : v).ToArray())];
+                    gridRow.Tag = new iGRow(this, gridRow);
+                }
             }
             finally
             {

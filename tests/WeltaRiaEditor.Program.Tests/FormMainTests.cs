@@ -453,6 +453,31 @@ namespace WeltaRiaEditor.Program.Tests
         }
 
         [Fact]
+        public void ARatingTickedInTheGridIsTheOneDeleted()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            var ratings = new System.Data.DataTable();
+            ratings.Columns.Add("X", typeof(bool));
+            ratings.Columns.Add("NFRCID", typeof(string));
+            foreach (string id in new[] { "A-1", "A-2", "A-3" })
+                ratings.Rows.Add(false, id);
+            dataAccess.Answers["GetAllCPDValues"] = new List<string> { "Line A" };
+            dataAccess.Answers["GetNFRCRatingsForProductLine"] = ratings;
+            FormMain form = OpenInMemory(EditorMemory.Editor(dataAccess));
+            MessageBoxCloser.Answer(() => Items(form.MainMenuStrip.Items).First(i => i.Name == "manageNFRCDataToolStripMenuItem").PerformClick(), f =>
+            {
+                // The user's tick: the grid's check box cell of the second rating committed.
+                ((DataGridView)f.Controls.Find("igNFRCRatings", true)[0].Controls[0]).Rows[1].Cells[0].Value = true;
+                ((Button)f.Controls.Find("btnDelete", true)[0]).PerformClick();
+                return DialogResult.Cancel;
+            });
+            var delete = dataAccess.Calls.Single(c => c.MethodName == "DeleteOrUndeleteNFRCRecords");
+            Assert.Equal(new[] { "A-2" }, ((System.Data.DataTable)delete.Args[0]).Select("X=true").Select(r => (string)r["NFRCID"]));
+            EditorField.SetValue(form, null);
+            form.Close();
+        }
+
+        [Fact]
         public void DoneClosesTheEditor()
         {
             FormMain form = Open(out _);
