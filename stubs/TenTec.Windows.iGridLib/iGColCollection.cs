@@ -19,7 +19,8 @@ namespace TenTec.Windows.iGridLib
         }
 
         /// <summary>Adds one column a pattern: a check box column for a Check style, else a text
-        /// column, read-only when its style says so.</summary>
+        /// column, read-only when its style says so; the style is the column's and takes part in
+        /// editing (see iGrid.Editor.cs).</summary>
         public void AddRange(iGColPattern[] patterns)
         {
             foreach (iGColPattern pattern in patterns)
@@ -32,7 +33,7 @@ namespace TenTec.Windows.iGridLib
                 }
                 else
                 {
-                    column = new DataGridViewTextBoxColumn();
+                    column = new DataGridViewTextBoxColumn { CellTemplate = new iGrid.TextCell() };
                 }
 
                 column.Name = pattern.Key;
@@ -40,9 +41,12 @@ namespace TenTec.Windows.iGridLib
                 column.SortMode = DataGridViewColumnSortMode.NotSortable;
                 column.ReadOnly = style != null && style.ReadOnly == iGBool.True;
                 m_oOwner.Grid.Columns.Add(column);
-                iGCol.Of(m_oOwner, column).ApplyPattern(pattern);
+                iGCol col = iGCol.Of(m_oOwner, column);
+                col.ApplyPattern(pattern);
+                col.CellStyle = style;
             }
 
+            m_oOwner.HookColStyles();
             m_oOwner.ApplyAutoWidth();
         }
     }
