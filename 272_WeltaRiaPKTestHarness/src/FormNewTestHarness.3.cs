@@ -664,7 +664,7 @@ namespace WeltaRia.PKTestHarness
 
 			// If the clipboard holds no text, this yields null, and NewLineFromPPX then rejects it
 			// as an invalid configuration.
-			string sPpXml = (string)Clipboard.GetDataObject().GetData(typeof(string));
+			string sPpXml = (string)Clipboard.GetDataObject()?.GetData(typeof(string));
 			this.NewLineFromPPX(sPpXml, true);
 		}
 

@@ -973,7 +973,7 @@ namespace WeltaRia.PKTestHarness
 
             // The clipboard text goes through without a null check. Clipboard data that is not
             // text arrives as null at LoadLineFromPPX.
-            var unitConfigXml = (string) Clipboard.GetDataObject().GetData(typeof (string));
+            var unitConfigXml = (string) Clipboard.GetDataObject()?.GetData(typeof (string));
 
             LoadLineFromPPX(unitConfigXml, true, null, Resources.Strings.StubLineDescriptionFromClipboard);
         }

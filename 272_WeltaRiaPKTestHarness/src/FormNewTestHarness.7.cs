@@ -215,7 +215,7 @@ namespace WeltaRia.PKTestHarness
 			if (line == null)
 				return;
 
-			string snapshotsXml = (string)(Clipboard.GetDataObject().GetData(typeof(string)));
+			string snapshotsXml = (string)(Clipboard.GetDataObject()?.GetData(typeof(string)));
 
 			CompareQuestionSnapshots(line, snapshotsXml);
 		}

@@ -263,6 +263,10 @@ namespace PKTestHarness.Tests
                 form.Show();
                 // Without a line the view asks for one.
                 Assert.Equal(new[] { "Select a line first." }, Click(form, "menuItemViewUnitXML", f => DialogResult.OK));
+                // An empty clipboard is refused as no unit configuration, and no line is added.
+                Clipboard.Clear();
+                Assert.Single(Click(form, "mnuLoadLineFromPpxClipboard", f => DialogResult.OK));
+                Assert.Equal(new[] { "Select a line first." }, Click(form, "menuItemViewUnitXML", f => DialogResult.OK));
                 string unit = "<windowgroup PKVersion=\"101\"><wsid Value=\"7\" /></windowgroup>";
                 Clipboard.SetText(unit);
                 Click(form, "mnuLoadLineFromPpxClipboard", f => DialogResult.OK);
