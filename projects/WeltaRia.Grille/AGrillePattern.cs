@@ -70,7 +70,8 @@ namespace WeltaRia
             copy.Questions = (QuestionList)Questions?.Clone();
             copy.GrilleBars = new GrilleBarList();
             copy.GrilleBars.AddRange(GrilleBars);
-            copy.glass = new List<Glass>(glass);
+            copy.glass = (List<Glass>)Activator.CreateInstance(glass.GetType());
+            copy.glass.AddRange(glass);
             return copy;
         }
 

@@ -129,7 +129,8 @@ namespace WeltaRia
             copy.AllGrillePatterns = new GrillePatternList();
             copy.AllGrillePatterns.AddRange(AllGrillePatterns.ConvertAll(pattern => pattern.Clone(dataAccess)));
             copy.Grillepattern = Grillepattern == null ? null : copy.GetGrillePattern(Grillepattern.GPI) ?? Grillepattern.Clone(dataAccess);
-            copy.glass = new List<Glass>(glass);
+            copy.glass = (List<Glass>)Activator.CreateInstance(glass.GetType());
+            copy.glass.AddRange(glass);
             if (copy.Grillepattern != null) { copy.Grillepattern.window = copy; copy.Grillepattern.glass = copy.glass; }
             copy.SubUnits = new SubUnitList();
             copy.SubUnits.AddRange(SubUnits);

@@ -318,6 +318,18 @@ Public Class RectanglePatternTests
     End Sub
 
     <Fact>
+    Public Sub LaysOutTheGrilleOfAWindowsCopyAsTheDataAccessCachesIt()
+        Dim window As AWindow = LoadPattern("1325", 20, 30).window
+        Dim copy = window.Clone(False, window.DataAccess)
+
+        copy.Grillepattern.ApplyLayout()
+
+        Assert.IsType(Of GlassList)(copy.glass)
+        Assert.Same(copy.glass, copy.Grillepattern.glass)
+        Assert.Equal(2, copy.Grillepattern.GrilleBars.Count)
+    End Sub
+
+    <Fact>
     Public Sub TheGridFilterCountsTheLitesOfTheBarsThePatternLaysOut()
         Dim pattern = LoadPattern("1325", 20, 30)
         pattern.ApplyLayout()
