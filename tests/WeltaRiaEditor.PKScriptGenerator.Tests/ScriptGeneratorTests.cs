@@ -157,6 +157,27 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
         }
 
         [Fact]
+        public void AnNFRCRuleCompilesAndSetsItsFieldForTheUnitsWhereItsConditionHolds()
+        {
+            RuleDefinition rule = HideColonialWhereWhite();
+            rule.RuleType = SimpleRuleTypes.ViewDictionary;
+            rule.ActionInformation.Action = SRActions.SetEnumString;
+            rule.ActionInformation.TargetQuestion = new SimpleRuleQuestion { GenericIntID = (int)TormeVex.NFRCFields.FT_UValue, AnswerValue = "0.30", AnswerName = "0.30" };
+            var data = new RulesInMemory();
+            data.Rules[SimpleRuleTypes.NFRC] = new RuleDefinitionList { rule };
+            var generator = new SimpleRuleScriptGenerator(new GenerateScriptOptions(), (IEditorDataAccess)data.GetTransparentProxy());
+            var entry = CompiledFilter(Script(generator.GenerateNFRCScript(new Version(3, 5, 1020, 0))));
+            var white = new Dictionary<TormeVex.NFRCFields, string>();
+            var bronze = new Dictionary<TormeVex.NFRCFields, string>();
+
+            Assert.True(entry.NFRCFieldSetting(Unit("White"), ref white));
+            Assert.False(entry.NFRCFieldSetting(Unit("Bronze"), ref bronze));
+
+            Assert.Equal("0.30", white[TormeVex.NFRCFields.FT_UValue]);
+            Assert.Empty(bronze);
+        }
+
+        [Fact]
         public void AFilterRuleHoldsWhereItsOwnConditionOrItsOrConditionHolds()
         {
             var rule = HideColonialWhereWhite();

@@ -107,6 +107,16 @@ Partial Public MustInherit Class NonCS_WindowQuestionFiltering
 #End Region
 
 #Region " Ratings "
+    ''' <summary>The NFRC fields the PK's NFRC rules set for the unit, by which its ratings are looked up: none unless a PK sets them.</summary>
+    Public Overridable Function NFRCFieldSetting(ByVal SourceWindow As AWindow, ByRef oDictionary As Dictionary(Of NFRCFields, String)) As Boolean
+        Return False
+    End Function
+
+    ''' <summary>As NFRCFieldSetting, for the dynamic NFRC ratings table: each field's value with its ID.</summary>
+    Public Overridable Function NFRCFieldSettingDynamic(ByVal SourceWindow As AWindow, ByRef oDictionary As Dictionary(Of NFRCFields, NFRCFieldInfo)) As Boolean
+        Return False
+    End Function
+
     Public Overridable Sub FilterRatingQuestions(ByVal SourceWindow As AWindow)
     End Sub
 
