@@ -4,13 +4,13 @@ namespace TenTec.Windows.iGridLib
 {
     public partial class iGRowCollection
     {
-        /// <summary>Adds a row at the end at the pattern's level, its cells' back colour the pattern style's.</summary>
+        /// <summary>Adds a row at the end at the pattern's level, its cells' back colour and read-only flag the pattern style's.</summary>
         public iGRow Add(iGRowPattern pattern)
         {
             return ApplyPattern(Add(), pattern);
         }
 
-        /// <summary>The row at the pattern's level with its tree button, its cells' back colour the pattern style's.</summary>
+        /// <summary>The row at the pattern's level with its tree button, its cells' back colour and read-only flag the pattern style's.</summary>
         private static iGRow ApplyPattern(iGRow row, iGRowPattern pattern)
         {
             row.Level = pattern.Level;
@@ -18,6 +18,7 @@ namespace TenTec.Windows.iGridLib
             if (pattern.CellStyle != null)
             {
                 row.CellStyle.BackColor = pattern.CellStyle.BackColor;
+                row.CellStyle.ReadOnly = pattern.CellStyle.ReadOnly;
                 row.ApplyBackColor();
             }
             return row;

@@ -71,5 +71,29 @@ namespace WeltaRiaEditor.Screens.Tests
             var deleted = (IEnumerable<ProductTreeMarketingText>)dataAccess.Calls.Single(c => c.MethodName == "DeleteMarketingText").Args[0];
             Assert.Equal(new[] { "5 3 0 " }, deleted.Select(t => $"{t.TreeNodeID} {(int)t.NodeType} {t.DisplayOrder} {t.Text}"));
         }
+
+        [Fact]
+        public void MarketingTextLoadsASeriesFamilyAndItsHeaderRowsCannotBeEdited()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetAllTreeNodes"] = new ProductTreeNodeList { new ProductTreeNode { ID = 5, Name = "Windows" } };
+            dataAccess.Answers["GetMarketingText"] = new List<ProductTreeMarketingText>();
+            dataAccess.Answers["GetTemplatesByType"] = new TemplateList { new Template { ID = 7, DisplayName = "Classic" } };
+            EditorAppObject editor = EditorMemory.Editor(dataAccess);
+            Func<Form, DialogResult> answer = f => f is TormeVex.ZALDETIAThreadBox4 ? DialogResult.None : DialogResult.OK;
+            using (var form = new FormMarketingText(editor))
+            {
+                MessageBoxCloser.Answer(() => form.Show(), answer);
+                form.Enabled = true;
+                var grid = (iGrid)form.Controls.Find("igMarketingText", true)[0];
+                Assert.Equal(new object[] { "Series Family", "Classic", "Windows" }, Enumerable.Range(0, grid.Rows.Count).Select(r => grid.Rows[r].Cells["TreeNameColumn"].Value).ToArray());
+                // The header row takes no typing; the family's own row does.
+                DataGridView cells = grid.Controls.OfType<DataGridView>().Single();
+                cells.CurrentCell = cells.Rows[0].Cells[2];
+                Assert.False(cells.BeginEdit(false));
+                cells.CurrentCell = cells.Rows[1].Cells[2];
+                Assert.True(cells.BeginEdit(false));
+            }
+        }
     }
 }
