@@ -784,11 +784,11 @@ namespace TrackPointMaintenance
                     es.Dispose();
                 }
 
-                // After a successful export the open error form is disposed, and its FormClosed
+                // After a successful export the open error form is closed, and its FormClosed
                 // handler releases the field.
                 if (m_frmViewErrors != null)
                 {
-                    m_frmViewErrors.Dispose();
+                    m_frmViewErrors.Close();
                 }
             }
             else // we have errors, view them

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Data;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using System.Xml;
 using TormeVex.Security;
@@ -61,6 +62,38 @@ namespace TrackPointMaintenance.Tests
                 Assert.IsType<FormMaintenanceMain>(screen);
                 Assert.Equal(new[] { "Error" }, dialogs);
                 Assert.Contains("ConnectionString", error);
+                screen.Dispose();
+            }
+        }
+
+        [Fact]
+        public void AnExportAfterARetriedOneStillShowsItsErrors()
+        {
+            DataSet ds = PartsData();
+            ds.Tables["ItemGroups"].Columns.Add("Name");
+            ds.Tables["ParentBranches"].Columns.Add("IsActive", typeof(bool));
+            ds.Tables["Vendors"].Columns.Add("IsDeleted", typeof(bool));
+            ds.Tables["UnitsOfMeasure"].Columns.Add("Status", typeof(bool));
+            DataRow blank = ds.Tables["ItemMasters"].Rows.Add(3, " ", "Blank", 0, 0);
+            using (FormScheduler window = Window("<MPTrackPointMassMaintenance Value=\"1\" />"))
+            {
+                window.Show();
+                Form screen = null;
+                MessageBoxCloser.Answer(() => screen = (Form)window.OpenScreen("Inventory/TrackPoint Mass Maintenance"), dialog => DialogResult.OK);
+                // The TrackPoint data the database would have given (SQL Server, not here).
+                typeof(FormMaintenanceMain).GetField("m_dsTrackPoint", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(screen, ds);
+                typeof(FormMaintenanceMain).GetMethod("InitializeControls", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(screen, new object[] { false });
+                ToolStripItem export = ((ToolStrip)screen.Controls.Find("tsMain", true).Single()).Items["tsbtnExport"];
+                export.PerformClick();
+                Form errors = Application.OpenForms.OfType<FormViewErrors>().Single();
+
+                // Retried once the code is typed, the export passes validation and ends with its save refused.
+                blank["Code"] = "DOOR-3";
+                MessageBoxCloser.Answer(((Button)errors.Controls.Find("btnRetryExport", true).Single()).PerformClick, dialog => DialogResult.OK);
+                blank["Code"] = " ";
+                export.PerformClick();
+
+                Assert.True(Application.OpenForms.OfType<FormViewErrors>().Single().Visible);
                 screen.Dispose();
             }
         }
