@@ -704,6 +704,10 @@ namespace TrackPointMaintenance
             if (bContinueExport)
             {
                 // refresh the dataset to fill the rows with new data
+                // The rebind starts each control on a new change list, so the edits' lists are
+                // kept across it for the history written after the save.
+                InventoryChangeList[] changes = { itemMastersControl1.ChangeList, itemLocationsControl1.ChangeList,
+                    vendorPartLocationsControl1.ChangeList, unitsOfMeasureControl1.ChangeList, standardCostingControl1.ChangeList };
                 try
                 {
                     // Rebind the controls to the current dataset before the save. If this throws,
@@ -715,6 +719,11 @@ namespace TrackPointMaintenance
                     Cursor = Cursors.Default;
                     return;
                 }
+                itemMastersControl1.ChangeList = changes[0];
+                itemLocationsControl1.ChangeList = changes[1];
+                vendorPartLocationsControl1.ChangeList = changes[2];
+                unitsOfMeasureControl1.ChangeList = changes[3];
+                standardCostingControl1.ChangeList = changes[4];
 
                 try
                 {

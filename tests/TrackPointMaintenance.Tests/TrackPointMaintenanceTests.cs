@@ -66,24 +66,31 @@ namespace TrackPointMaintenance.Tests
             }
         }
 
-        [Fact]
-        public void AnExportAfterARetriedOneStillShowsItsErrors()
+        /// <summary>Mass maintenance opened from the main window on the TrackPoint data the database would have given (SQL Server, not here), and its Export button.</summary>
+        private static ToolStripItem Export(FormScheduler window, DataSet ds, out Form screen)
         {
-            DataSet ds = PartsData();
             ds.Tables["ItemGroups"].Columns.Add("Name");
             ds.Tables["ParentBranches"].Columns.Add("IsActive", typeof(bool));
             ds.Tables["Vendors"].Columns.Add("IsDeleted", typeof(bool));
             ds.Tables["UnitsOfMeasure"].Columns.Add("Status", typeof(bool));
+            window.Show();
+            Form opened = null;
+            MessageBoxCloser.Answer(() => opened = (Form)window.OpenScreen("Inventory/TrackPoint Mass Maintenance"), dialog => DialogResult.OK);
+            typeof(FormMaintenanceMain).GetField("m_dsTrackPoint", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(opened, ds);
+            typeof(FormMaintenanceMain).GetMethod("InitializeControls", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(opened, new object[] { false });
+            screen = opened;
+            return ((ToolStrip)screen.Controls.Find("tsMain", true).Single()).Items["tsbtnExport"];
+        }
+
+        [Fact]
+        public void AnExportAfterARetriedOneStillShowsItsErrors()
+        {
+            DataSet ds = PartsData();
             DataRow blank = ds.Tables["ItemMasters"].Rows.Add(3, " ", "Blank", 0, 0);
             using (FormScheduler window = Window("<MPTrackPointMassMaintenance Value=\"1\" />"))
             {
-                window.Show();
-                Form screen = null;
-                MessageBoxCloser.Answer(() => screen = (Form)window.OpenScreen("Inventory/TrackPoint Mass Maintenance"), dialog => DialogResult.OK);
-                // The TrackPoint data the database would have given (SQL Server, not here).
-                typeof(FormMaintenanceMain).GetField("m_dsTrackPoint", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(screen, ds);
-                typeof(FormMaintenanceMain).GetMethod("InitializeControls", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(screen, new object[] { false });
-                ToolStripItem export = ((ToolStrip)screen.Controls.Find("tsMain", true).Single()).Items["tsbtnExport"];
+                Form screen;
+                ToolStripItem export = Export(window, ds, out screen);
                 export.PerformClick();
                 Form errors = Application.OpenForms.OfType<FormViewErrors>().Single();
 
@@ -94,6 +101,22 @@ namespace TrackPointMaintenance.Tests
                 export.PerformClick();
 
                 Assert.True(Application.OpenForms.OfType<FormViewErrors>().Single().Visible);
+                screen.Dispose();
+            }
+        }
+
+        [Fact]
+        public void AnExportWhoseSaveIsRefusedKeepsTheEditsForTheChangeHistory()
+        {
+            using (FormScheduler window = Window("<MPTrackPointMassMaintenance Value=\"1\" />"))
+            {
+                Form screen;
+                ToolStripItem export = Export(window, PartsData(), out screen);
+                Func<InventoryChangeList> changes = () => ((ItemMastersControl)screen.Controls.Find("itemMastersControl1", true).Single()).ChangeList;
+                changes().Add("1", "Code", "DOOR-1", "DOOR-9");
+
+                Assert.Equal(new[] { "Error" }, MessageBoxCloser.Answer(export.PerformClick, dialog => DialogResult.OK));
+                Assert.Equal(new[] { "1" }, changes().Changes.Keys);
                 screen.Dispose();
             }
         }
