@@ -47,7 +47,7 @@ namespace WeltaRiaEditor.Program.Tests
 
         private static IEnumerable<ToolStripMenuItem> Items(ToolStripItemCollection items)
         {
-            return items.OfType<ToolStripMenuItem>().SelectMany(i => new[] { i }.Concat(Items(i.DropDownItems)));
+            return items.OfType<ToolStripMenuItem>().SelectMany(i => new[] { i }.Concat(i.HasDropDownItems ? Items(i.DropDownItems) : new ToolStripMenuItem[0]));
         }
 
         [Fact]
