@@ -115,6 +115,34 @@ namespace WeltaRiaEditor.Program.Tests
         }
 
         [Fact]
+        public void CancellingANewOffsetGroupsTypeLeavesTheOffsetsScreenAsItWas()
+        {
+            FormMain form = Open(new EditorMemory.MemoryDataAccess(), editor => typeof(EditorAppObject).GetProperty("ChangeControl").SetValue(editor, new WeltaRiaEditor.TemplatesLogicCore.PKChangeControl(1, Guid.NewGuid(), "demo", editor.DataAccess)));
+            Exception thrown = null;
+            Click(form, "mnuTemplatesEntryDoorOffsets", f =>
+            {
+                if (!(f is ZALDETIA.ZalnoTix.DrawingDiscovery.UI.DrawingOffsetsForm))
+                    return DialogResult.Cancel;
+                f.BeginInvoke((Action)(() =>
+                {
+                    ToolStripItem add = FindItem(f, "tsbAdd");
+                    try { add.PerformClick(); }
+                    catch (Exception ex) { thrown = ex; }
+                    f.DialogResult = DialogResult.Cancel;
+                }));
+                return DialogResult.None;
+            });
+            Assert.Null(thrown);
+            Close(form);
+        }
+
+        private static ToolStripItem FindItem(Control control, string name)
+        {
+            return control is ToolStrip strip && strip.Items.ContainsKey(name) ? strip.Items[name]
+                : control.Controls.Cast<Control>().Select(c => FindItem(c, name)).FirstOrDefault(i => i != null);
+        }
+
+        [Fact]
         public void AboutShowsTheNameAndVersion()
         {
             FormMain form = Open(new EditorMemory.MemoryDataAccess());

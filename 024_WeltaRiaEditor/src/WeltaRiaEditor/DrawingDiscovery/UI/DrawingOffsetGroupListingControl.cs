@@ -186,6 +186,7 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
 					}
 					else {
 						this.AddingGroup = false;                        
+						return;
 					}
 				}
 				else {
