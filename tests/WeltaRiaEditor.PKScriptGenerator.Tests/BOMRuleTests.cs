@@ -113,6 +113,34 @@ namespace WeltaRiaEditor.PKScriptGenerator.Tests
             Assert.True(bom.CSAssemblyPartFiltering(Unit("Bronze"), 3, 12));
         }
 
+        [Fact]
+        public void AMullPartExclusionOnTheMullsLengthCompilesAndExcludesThePartOfALongMull()
+        {
+            var data = new ScriptGeneratorTests.RulesInMemory { StandardPKVersion = "3.5.1020.0" };
+            RuleDefinition rule = PartRuleWhereWhite(9, SimpleRuleTypes.MullPartExclusion, SRActions.Hide);
+            rule.ConditionInformation.Source = null;
+            rule.ConditionInformation.MullLength = 30;
+            rule.ConditionInformation.ConditionTypes.MullLengthCondition = ConditionTypes.GreaterThan;
+            var exclusions = new RuleDefinitionList { rule };
+            exclusions.BOMTargetID = 12;
+            data.BomRules[SimpleRuleTypes.MullPartExclusion] = new List<RuleDefinitionList> { exclusions };
+            data.Scripts[140] = "Imports WeltaRia\nImports TormeVex\nImports WeltaRia.PKLibrary\nPublic Class GeneratedScript_BillOfMaterials\n    Inherits NonCS_BillOfMaterials\nEnd Class\n";
+            var messages = new List<string>();
+            var generator = new ScriptGenerator(new GenerateScriptOptions { GenerateAllBOM = true }, (WeltaRiaEditor.Data.IEditorDataAccess)data.GetTransparentProxy());
+            generator.StatusMessage += (caller, args) => messages.Add(args.Message);
+
+            Assert.True(generator.GenerateScript(null), string.Join(Environment.NewLine, messages));
+            Assert.Contains("IIf(mull.MullOrientation", data.Scripts[140]);
+            var bom = (WeltaRia.PKLibrary.NonCS_BillOfMaterials)Activator.CreateInstance(Assembly.LoadFile(ScriptGeneratorTests.CompiledLibrary(data.Scripts[140], "PKSample", "PKSampleBOMMull")).GetType("PKSample.GeneratedScript_BillOfMaterials"));
+            var mull = new WeltaRia.Mull(WeltaRia.MullOrientations.Vertical) { Width = 2, Height = 40 };
+            var common = new WeltaRia.VSACommon();
+            common.Windows.Add(Unit("White"));
+
+            Assert.False(bom.CSMullAssemblyPartFiltering(mull, common, 3, 12));
+            mull.Height = 20;
+            Assert.True(bom.CSMullAssemblyPartFiltering(mull, common, 3, 12));
+        }
+
         /// <summary>A data access whose attribute table of group 4 holds "10".</summary>
         private class SillTable : System.Runtime.Remoting.Proxies.RealProxy
         {

@@ -421,7 +421,7 @@ namespace ZALDETIA.CreateNewPK
         }
         string[] GetGlobalImports()
         {
-            return new string[] {"System.Collections","System.Collections.Generic","CommonLibrary=TormeVex"};
+            return new string[] {"Microsoft.VisualBasic","System.Collections","System.Collections.Generic","CommonLibrary=TormeVex"};
         }
 
         /// <summary>
