@@ -105,6 +105,23 @@ namespace PKTestHarness.Tests
         }
 
         [Fact]
+        public void DXFExportWritesTheNewLinesDrawing()
+        {
+            string file = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid() + ".dxf");
+            var menuItem = (ToolStripItem)typeof(FormNewTestHarness).GetField("menuItemDXFExport", Private).GetValue(m_oForm);
+            MessageBoxCloser.Answer(() => menuItem.PerformClick(), dialog =>
+            {
+                Func<Control, IEnumerable<Control>> all = null;
+                all = c => c.Controls.Cast<Control>().SelectMany(child => new[] { child }.Concat(all(child)));
+                all(dialog).OfType<ComboBox>().First(c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = file;
+                ((Button)dialog.AcceptButton).PerformClick();
+                return DialogResult.OK;
+            });
+            Assert.EndsWith("EOF", System.IO.File.ReadAllText(file).Trim());
+            System.IO.File.Delete(file);
+        }
+
+        [Fact]
         public void TheCustomerTotalTakesEachLineItemsFreightLaborAndTaxOnItsExtendedPrice()
         {
             clsLineItem item = Lines()[0].LineItems[0];

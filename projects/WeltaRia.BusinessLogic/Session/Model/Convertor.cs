@@ -184,6 +184,8 @@ namespace WeltaRia.BusinessLogic
                 item.DealerExtendedPrice = item.DealerPrice * item.Quantity;
                 line.LineItems.Add(item);
             }
+            // The line's drawing is the whole group's, as 172's new line draws it (the harness's drawing and DXF views read it).
+            line.SerializedDrawingPrimes = new ZALDETIA.Controls.RenderControl.PrimeConverter().ConvertPrimeToStream(windowGroup.GetPrimeContainers());
 
             string description = string.IsNullOrEmpty(windowGroup.ShortDescription)
                 ? string.Join(", ", line.LineItems.Select(i => i.Description).Where(d => !string.IsNullOrEmpty(d)))
