@@ -230,6 +230,13 @@ namespace PKTestHarness.Tests
         }
 
         [Fact]
+        public void CalculateRoutingsShowsTheRoutingsOfTheLinesUnit()
+        {
+            // The routings of the line's one mulled group, as the scheduler reads them (see below).
+            Assert.Contains("<Assemblies", Click("menuItemCalculateRoutings").Single());
+        }
+
+        [Fact]
         public void CalculatedRoutingsAreReadByTheSchedulerAsAWorkOrdersRoutings()
         {
             var assembly = new ZALDETIA.SchedulerNET.SubAssembly { Name = "Frame" };

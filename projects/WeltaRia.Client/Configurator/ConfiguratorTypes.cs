@@ -1,12 +1,12 @@
 namespace WeltaRia
 {
-    /// <summary>Which configurator a window and door configurator is (172's WindowAndDoorConfiguratorType).</summary>
+    /// <summary>Which configurator a window and door configurator is (172's WindowAndDoorConfiguratorType; the harness names Standard Single and Sunroom SunRoom).</summary>
     public enum WindowAndDoorConfiguratorTypes
     {
         Standard,
         Sunroom,
-        Single,
-        SunRoom,
+        Single = Standard,
+        SunRoom = Sunroom,
     }
 
     /// <summary>A new line made from name/value pairs (NewLineItemMasterFromNameValuePairs).</summary>
