@@ -148,7 +148,7 @@ namespace ZALDETIA.Autoloader
                 bool updated = false;
                 try
                 {
-                    updated = GetApplicationFiles(m_oALThreadHelper, true) && (!pkUpdate || GetPKData(m_oALThreadHelper));
+                    updated = GetApplicationFiles(m_oALThreadHelper, true) && AddNewConfigurators(manifest) && (!pkUpdate || GetPKData(m_oALThreadHelper));
                 }
                 finally
                 {
@@ -400,6 +400,25 @@ namespace ZALDETIA.Autoloader
                 oAutoloaderLib.PostMessageToLogFile("Getting PK version " + PKVersion + " failed: " + ex.Message, "Autoloader.GetPKData", true);
                 return false;
             }
+        }
+
+        /// <summary>
+        /// The open Configurator section: each configurator the manifest lists as new is added to the local database
+        /// (008's AddNewConfigurator: its row, with its type, assembly and class, and its version), before its PK, whose
+        /// version row then takes the PK's details; the section is closed. Nothing added them, so the client programs
+        /// found no configurator of the PK the run fetched.
+        /// </summary>
+        private bool AddNewConfigurators(XmlDocument manifest)
+        {
+            if (!oAutoloaderLib.CheckManifestNode(AutoloaderLib.Shared.NodeTypes.Configurator))
+                return true;
+            foreach (XmlElement configurator in manifest.SelectNodes("/AutoloaderManifest/Configurators/ConfiguratorType[@action='" + ConfiguratorAction.New + "']"))
+                if (!oAutoloaderLib.AddNewConfigurator(new AutoloaderLib.ConfiguratorStruct { ConfiguratorID = new Guid(configurator.GetAttribute("id")),
+                    ConfiguratorNewVersion = int.Parse(configurator["Version"].GetAttribute("newversion")), WorkingPath = configurator["Version"].GetAttribute("workingpath"),
+                    PKNewVersion = int.Parse(configurator["PKVersion"].GetAttribute("newversion")) }))
+                    return false;
+            UpdateManifestNode(AutoloaderLib.Shared.NodeTypes.Configurator);
+            return true;
         }
 
         /// <summary>The server's record of a PK version (AutoloaderLib.GetConfiguratorVersionID).</summary>

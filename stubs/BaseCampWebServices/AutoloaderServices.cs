@@ -10,7 +10,8 @@
 //                        WorkingPath=".." PKVersion="n" SecondaryName=".." SecondaryClass=".." /></Configurators>
 //                      the configurators the server holds, each at its current version and PK version
 //                        ([ManifestVersion="n" RequiresConfigUpdate="n" Percentage="n" ParentLevel="n"]: the
-//                        values GetConfiguratorVersionID gives for that version, 0 where left out)
+//                        values GetConfiguratorVersionID gives for that version, 0 where left out;
+//                        [AssemblyName=".." ClassName=".." Type="n" TTL="n" Order="n"]: the row GetServerConfigurator gives)
 //   Braberen\<working path>\pk<PK version>\   a PK version of a configurator: its own files are the main
 //                      PK (brand 0), each folder named after a brand's BackendName in Brands.xml (see
 //                      QuoteService.cs) holds that brand's files (zips); each file is one chunk of the
@@ -163,6 +164,16 @@ namespace BaseCampWebServices
                     Add(oReply, Call.Method + "Result", "Success");
                     AddList(oReply, "data", Elements("Configurators.xml", "Configurator").SelectMany(c =>
                         new[] { "ID", "Name", "VersionID", "Version", "WorkingPath", "PKVersion", "SecondaryName", "SecondaryClass" }.Select(c.GetAttribute)));
+                    return true;
+                case "GetServerConfigurator":
+                    // A configurator of Configurators.xml at the places AddNewConfigurator reads: 0 ID, 1 name, 2 assembly, 3 class, 4 last
+                    // update check (now), 5 TTL, 6 current version ID, 9 type, 10 order, 13 and 14 secondary names, 15 culture (none: invariant).
+                    XmlElement oServerConfigurator = Configurator(Call["configuratorID"]);
+                    Add(oReply, Call.Method + "Result", oServerConfigurator == null ? "Failed" : "Success");
+                    if (oServerConfigurator != null)
+                        AddList(oReply, "data", new[] { "ID", "Name", "AssemblyName", "ClassName", null, "TTL", "VersionID", null, null, "Type", "Order", null, null, "SecondaryName", "SecondaryClass", null }
+                            .Select((a, i) => i == 4 ? DateTime.Now.ToString("s", System.Globalization.CultureInfo.InvariantCulture) : a == null ? string.Empty
+                                : oServerConfigurator.HasAttribute(a) ? oServerConfigurator.GetAttribute(a) : i == 5 || i == 9 || i == 10 ? "0" : string.Empty));
                     return true;
                 case "CheckDatabaseUpdate":
                 case "CheckBrandedDatabaseUpdate":
