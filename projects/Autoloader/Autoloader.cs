@@ -355,7 +355,7 @@ namespace ZALDETIA.Autoloader
         /// The PK section the manifest opened (Autoloader.GetPKData, which 005's messages name): the
         /// server's configurator version, working path and PK version for the user, the PK's brands
         /// and their files (PKManifest.xml), downloaded and unzipped by GetPKFilesNew, then recorded in
-        /// the local database as its cache-only path does, and the section closed.
+        /// the local database as its cache-only path does (with the version's DLL list and dependencies), and the section closed.
         /// </summary>
         private bool GetPKData(AutoloaderStatusThreadHelper threadHelper)
         {
@@ -369,9 +369,13 @@ namespace ZALDETIA.Autoloader
                 string clientVersion = string.Empty;
                 int manifestVersion = 0, requiresConfigUpdate = 0, percentage = 0, parentLevel = 0;
                 DateTime createdDate = DateTime.MinValue;
+                PKDLLInfoList pkDLLInfoList = new PKDLLInfoList();
+                PKDependencyList pkDependencyList = new PKDependencyList();
+                string resultsInfo = string.Empty;
                 if (!oAutoloaderLib.GetMostRecentConfiguratorPKInformation(ref ConfiguratorVersion, ref ConfiguratorPath, ref PKVersion, ref allBrands, ref userBrands, ConfiguratorID, UserID)
                     || !oAutoloaderLib.GetBrandVersions(ref brands, ConfiguratorID, PKVersion, UserID)
-                    || !GetPKVersionInformation(ConfiguratorID, ConfiguratorVersion, PKVersion, ref versionID, ref clientVersion, ref manifestVersion, ref requiresConfigUpdate, ref percentage, ref parentLevel, ref createdDate))
+                    || !oAutoloaderLib.GetConfiguratorVersionID(ref versionID, ref clientVersion, ConfiguratorID, ConfiguratorVersion, PKVersion, ref manifestVersion,
+                        ref requiresConfigUpdate, ref percentage, ref pkDLLInfoList, ref resultsInfo, ref parentLevel, ref pkDependencyList, ref createdDate))
                 {
                     oAutoloaderLib.PostMessageToLogFile("Unable to retrieve PK information from the server for PK version " + PKVersion, "Autoloader.GetPKData", true);
                     return false;
@@ -392,6 +396,10 @@ namespace ZALDETIA.Autoloader
                 if (!GetPKFilesNew(threadHelper, true, pkFiles, brands, missingBrands, null) || !oAutoloaderLib.UpdateLocalBrandVersions(brands)
                     || !oAutoloaderLib.UpdateLocalDatabaseNewPKVersion(versionID, ConfiguratorVersion, clientVersion, PKVersion, manifestVersion, requiresConfigUpdate, percentage, parentLevel, createdDate))
                     return false;
+                // The PK's DLL list and dependencies, as 005's cache path records them (a failure is only logged); the run recorded neither,
+                // so the test harness read no DLL list for the PK.
+                if (!oAutoloaderLib.UpdateConfiguratorPKDLLList(resultsInfo, PKVersion) || !oAutoloaderLib.UpdatePKDependencies(pkDependencyList, PKVersion))
+                    oAutoloaderLib.PostMessageToLogFile("Unable to update local pk dll tables.", "Autoloader.GetPKData", true);
                 UpdateManifestNode(AutoloaderLib.Shared.NodeTypes.PK);
                 return true;
             }

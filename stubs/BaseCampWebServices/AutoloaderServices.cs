@@ -11,7 +11,8 @@
 //                      the configurators the server holds, each at its current version and PK version
 //                        ([ManifestVersion="n" RequiresConfigUpdate="n" Percentage="n" ParentLevel="n"]: the
 //                        values GetConfiguratorVersionID gives for that version, 0 where left out;
-//                        [AssemblyName=".." ClassName=".." Type="n" TTL="n" Order="n"]: the row GetServerConfigurator gives)
+//                        [AssemblyName=".." ClassName=".." Type="n" TTL="n" Order="n"]: the row GetServerConfigurator gives;
+//                        a <PKDLLList> child: the PK version's DLL list, as its inner XML)
 //   Braberen\<working path>\pk<PK version>\   a PK version of a configurator: its own files are the main
 //                      PK (brand 0), each folder named after a brand's BackendName in Brands.xml (see
 //                      QuoteService.cs) holds that brand's files (zips); each file is one chunk of the
@@ -144,7 +145,7 @@ namespace BaseCampWebServices
                     Add(oReply, "manifestVersion", fValue("ManifestVersion"));
                     Add(oReply, "requiresConfigUpdate", fValue("RequiresConfigUpdate"));
                     Add(oReply, "percentage", fValue("Percentage"));
-                    Add(oReply, "resultsInfo", string.Empty);
+                    Add(oReply, "resultsInfo", bVersion && oVersion["PKDLLList"] != null ? oVersion["PKDLLList"].InnerXml : string.Empty);
                     Add(oReply, "parentLevel", fValue("ParentLevel"));
                     Add(oReply, "pkDependencies", string.Empty);
                     Add(oReply, "sourceCreatedDate", XmlConvert.ToString(sVersionPK == null ? DateTime.MinValue : Directory.GetCreationTime(sVersionPK), XmlDateTimeSerializationMode.RoundtripKind));

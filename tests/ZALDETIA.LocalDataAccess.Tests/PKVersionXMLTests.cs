@@ -45,5 +45,21 @@ namespace ZALDETIA.LocalDataAccess.Tests
             Assert.True(autoloader.UpdateConfiguratorPKDLLList("<a/>", 5) && autoloader.UpdateConfiguratorPKDLLList("<b/>", 5));
             Assert.Equal("<b/>", access.GetPKVersionXML(22, 5));
         }
+
+        /// <summary>
+        /// The DLL list the server gives with the PK version the Autoloader fetches (started as the Scheduler starts it) is the one
+        /// the harness reads for that PK version (the run recorded none).
+        /// </summary>
+        [Fact]
+        public void TheHarnessReadsTheDLLListOfThePKTheAutoloaderFetched()
+        {
+            using (AutoloadedFolder autoloaded = new AutoloadedFolder("<PKDLLList><PKDLLInfoList><PKDLLInfo Name=\"PK12.dll\" /></PKDLLInfoList></PKDLLList>"))
+            {
+                Assert.Equal(0, autoloaded.ExitCode);
+                clsDataAccess access = new clsDataAccess(TormeVex.Brands.BrandDatabaseType.SqlLite, System.IO.Path.Combine(autoloaded.Root, "Braberen.sdf"), autoloaded.Root, db.UserID,
+                    new ZALDETIA.ApplicationConfiguration.LocalDataAccessConfiguration(), new CacheOptions());
+                Assert.Equal("<PKDLLInfoList><PKDLLInfo Name=\"PK12.dll\" /></PKDLLInfoList>", access.GetPKVersionXML((int)TormeVex.ConfiguratorTypes.PK, 12));
+            }
+        }
     }
 }
