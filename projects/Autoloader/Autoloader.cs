@@ -66,9 +66,30 @@ namespace ZALDETIA.Autoloader
 
         /// <summary>
         /// Runs the update and returns the exit code BaseCamp's service reads
-        /// (AutoLoaderCheckExistingRegistryReturnCode).
+        /// (AutoLoaderCheckExistingRegistryReturnCode). Meanwhile the folder's Heartbeat is written
+        /// each minute, and deleted at the end: BaseCamp's service stops a run whose Heartbeat is missing
+        /// or ten minutes old at its checks every two minutes, and 008's CheckForBackgroundDownload
+        /// reads a fresh one as a download still running.
         /// </summary>
         public int Run()
+        {
+            string heartbeat = Path.Combine(RootDirectory, "Heartbeat");
+            System.Threading.Timer timer = new System.Threading.Timer(state => { try { File.WriteAllText(heartbeat, DateTime.Now.ToString()); } catch (IOException) { } catch (UnauthorizedAccessException) { } }, null, 0, 60000);
+            try
+            {
+                return RunUpdate();
+            }
+            finally
+            {
+                using (ManualResetEvent stopped = new ManualResetEvent(false))
+                    if (timer.Dispose(stopped))
+                        stopped.WaitOne();
+                if (File.Exists(heartbeat))
+                    File.Delete(heartbeat);
+            }
+        }
+
+        private int RunUpdate()
         {
             try
             {

@@ -461,6 +461,28 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         [Fact]
+        public void Run_KeepsItsHeartbeatFreshWhileItDownloads_AsTheServiceAndAnotherRunReadIt()
+        {
+            // BaseCamp's service stops a run whose Heartbeat is missing at its first check, two minutes in; another run's
+            // CheckForBackgroundDownload (008) reads the same file: while the 33 chunks download, a download is running.
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            byte[] content = new byte[3000000];
+            new Random(1).NextBytes(content);
+            bool running = false;
+            System.Threading.Thread checker = new System.Threading.Thread(() =>
+            {
+                for (int i = 0; i < 600 && !File.Exists(Path.Combine(m_sRoot, "Temp", "a.txt")); i++)
+                    System.Threading.Thread.Sleep(50);
+                running = new AutoloaderLib.AutoloaderLib(m_sRoot).CheckForBackgroundDownload(true);
+            });
+            checker.Start();
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", Convert.ToBase64String(content), true, 1));
+            checker.Join();
+            Assert.True(running);
+            Assert.False(new AutoloaderLib.AutoloaderLib(m_sRoot).CheckForBackgroundDownload(true));
+        }
+
+        [Fact]
         public void Run_CanceledFromItsStatusWindow_StopsTheDownload()
         {
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
