@@ -57,9 +57,10 @@ namespace ZALDETIA.Autoloader
             return code == ReturnCodes.Success ? AutoloaderReturnCode.Success : AutoloaderReturnCode.Failed;
         }
 
+        /// <summary>The bytes a web method sends as Base64: none (null) where it sends nothing, empty for an empty chunk.</summary>
         private static byte[] FromBase64(string data)
         {
-            return string.IsNullOrEmpty(data) ? null : Convert.FromBase64String(data);
+            return data == null ? null : Convert.FromBase64String(data);
         }
 
         #region local data cache

@@ -155,6 +155,15 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         [Fact]
+        public void Run_WithAFileEmptiedOnTheServer_DownloadsItEmpty()
+        {
+            // An empty file is one empty chunk, which 008's GetChunkedNCompressed asks for again and then takes as the file's data.
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", string.Empty, false, 1));
+            Assert.Equal(0, new FileInfo(Path.Combine(m_sRoot, "Temp", "a.txt")).Length);
+        }
+
+        [Fact]
         public void TheStart_InBaseCampsTemporaryCopy_UpdatesTheClientFolderItsServiceXmlNames()
         {
             // The client folder holds the Autoloader's files; BaseCamp's service runs a copy of them, config
