@@ -123,12 +123,13 @@ namespace WeltaRia.ClientApplication
         public string CurrentDisplayedTab { get; set; }
         public clsApplicationObject AppObject { get; }
 
-        /// <summary>Lists the quote's lines.</summary>
+        /// <summary>Lists the quote's lines, none selected: the toolstrip is told so (the list's clear raises no selection change under Mono).</summary>
         public void ShowLines()
         {
             m_oLines.Items.Clear();
             foreach (clsLineItemMaster oLIM in Quote.LineItemMasters)
                 m_oLines.Items.Add(new ListViewItem(new[] { oLIM.Number.ToString(), oLIM.Description, oLIM.Quantity.ToString(), oLIM.Price.ToString("N2") }) { Tag = oLIM });
+            Lines_SelectedIndexChanged(m_oLines, EventArgs.Empty);
         }
 
         /// <summary>The IDs of the lines selected; null when none is, so that 071's alternate keeps its dialog's every line ticked.</summary>

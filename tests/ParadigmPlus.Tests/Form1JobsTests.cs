@@ -68,6 +68,24 @@ namespace ParadigmPlus.Tests
         }
 
         [Fact]
+        public void ACustomRegionsRefreshTurnsTheCADButtonOffWithTheLinesSelectionCleared()
+        {
+            clsQuotation oQuote = SaveQuoteWithLines("Windows");
+            Assert.True(m_oForm.Current_OpenQuote(oQuote.QuotationID, false, null, true, true, false, false, false, string.Empty, false));
+            foreach (clsLineItemMaster oLine in Tabs.CurrentQuote.LineItemMasters)
+                oLine.SerializedDrawingPrimes = new ZALDETIA.Controls.RenderControl.PrimeConverter().ConvertPrimeToStream(new ZALDETIA.Controls.RenderControl.Primes.PrimeContainerList { new ZALDETIA.Controls.RenderControl.Primes.PrimeContainer() });
+            ((ListView)Tabs.SelectedTab.Controls["Lines"]).Items[1].Selected = true;
+            ToolStripItem oCAD = Tabs.SelectedTab.Controls.OfType<ToolStrip>().Single().Items["CAD"];
+            Assert.True(oCAD.Enabled);
+
+            // The region deletes the selected line and asks for the quote to be shown again: no line is selected then.
+            Tabs.CurrentQuote.DeleteLineItemMaster(Tabs.CurrentQuote.LineItemMasters[1]);
+            m_oProgrammingPoints.GetCustomUIFrameworkInstance().GlobalEventAggregator.GetEvent<RefreshQuoteDisplayFromCustomRegionEvent>().Publish(new RefreshQuoteDisplayFromCustomRegionEventArgs());
+            Assert.Empty(((ListView)Tabs.SelectedTab.Controls["Lines"]).SelectedItems);
+            Assert.False(oCAD.Enabled);
+        }
+
+        [Fact]
         public void AProjectRenamedInTheTreeRenamesItsOpenQuote()
         {
             clsQuotation oQuote = SaveQuoteWithLines("Windows");
