@@ -73,6 +73,8 @@ namespace ValmeVo
                     lstClients.Items.Add(client);
             }
             lstClients.EndUpdate();
+            // The list filled again has no client selected (Mono's clear raises no selection change).
+            butOK.Enabled = lstClients.SelectedItem != null;
         }
     }
 }
