@@ -491,6 +491,16 @@ namespace ZALDETIA.SchedulerNET.Tests
         {
             return (int)(ShipmentWorkOrders.Select("IsLoaded = '0'").Length == 0 ? ShipmentStatus.Loaded : ShipmentStatus.PartiallyLoaded);
         }
+
+        public override bool IsAllOrdersLoadedToShipment(int ShipmentID)
+        {
+            return ShipmentWorkOrders.Select("IsLoaded = '0'").Length == 0;
+        }
+
+        public override void MarkShipmentCompleted(Guid UserID, Guid MachineID, int ShipmentID, bool AssembliesStatus, CompleteShipmentSelection Selection, int MoveToShipmentID)
+        {
+            Writes.Add("complete shipment " + ShipmentID);
+        }
     }
 
     /// <summary>The main window's screens, each made and set up through its own Initialize, on data handed in.</summary>
@@ -837,6 +847,26 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Scan(load, "10x1");
                 Assert.Equal("Invalid input: 10x1", Find<Label>(load, "lblScanStatus").Text);
                 Assert.Single(m_oData.Writes);
+            }
+        }
+
+        [Fact]
+        public void AShipmentWhoseLastWorkOrderIsScannedIsMarkedCompleteOnYesAndLeavesTheList()
+        {
+            // Mono raises the combo boxes' SelectedIndexChanged as the completed shipment leaves them, with none selected.
+            m_oData.User.SecurityXML = "<ZALDETIASecurity><MPCanCloseShipmentFromScanForm Value=\"1\" /></ZALDETIASecurity>";
+            typeof(SchedulerConfiguration).GetField("m_bScanWithSP", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).SetValue(m_oData.SchedulerConfiguration, true);
+            m_oData.ShipmentWorkOrders.Rows.Add(501, "1001 1 of 1", "", Guid.NewGuid(), 0, 0, 0);
+
+            using (Form load = (Form)m_oWindow.OpenScreen("Bar Coding/Load Work Order To Shipment"))
+            {
+                Find<ComboBox>(load, "cbShipments").SelectedIndex = 0;
+                List<string> said = MessageBoxCloser.Answer(() => Scan(load, "1001"), dialog => DialogResult.Yes);
+
+                Assert.Equal(new[] { "Mark Shipment as Complete" }, said);
+                Assert.Equal(new[] { "load work order 501 on shipment 8", "complete shipment 8" }, m_oData.Writes);
+                Assert.Empty(Find<ComboBox>(load, "cbShipments").Items);
+                Assert.Empty(Find<ComboBox>(load, "cbShipmentsName").Items);
             }
         }
 

@@ -587,7 +587,8 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 		/// <param name="e"></param>
 		private void cbShipmentsName_SelectedIndexChanged(object sender, System.EventArgs e)
 		{			
-			if(shipments.Count > 0)
+			// Mono raises this, with none selected, as the selected shipment is removed; Windows does not.
+			if(shipments.Count > 0 && cbShipmentsName.SelectedIndex >= 0)
 			{
 				// The flag stops cbShipments_SelectedIndexChanged from loading the shipment a
 				// second time while this handler syncs its index.
@@ -613,7 +614,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 		/// <param name="e"></param>
 		private void cbShipments_SelectedIndexChanged(object sender, System.EventArgs e)
 		{
-			if(shipments.Count > 0)
+			if(shipments.Count > 0 && cbShipments.SelectedIndex >= 0)
 			{
 				if(!m_SelectedName)
 				{
