@@ -892,11 +892,11 @@ namespace ZALDETIA.SchedulerNET
 							}
 						}
 					}
-					else
-					{
-						ZALDETIABox.Show("Error printing report: data file and/or reports not found.", "Error", MessageBoxButtons.OK);
-					}
 				}
+			}
+			else
+			{
+				ZALDETIABox.Show("Error printing report: data file and/or reports not found.", "Error", MessageBoxButtons.OK);
 			}
 		}
 

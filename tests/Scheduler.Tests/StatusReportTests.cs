@@ -105,6 +105,32 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void TheStatusReportsPrintCancelledInThePrintDialogPrintsNothingAndSaysNoError()
+        {
+            m_oData.Customers.Add(new Clients { ClientID = Guid.NewGuid(), IntegrationID = "C-7", ClientName = "Harbor Homes" });
+            m_oData.StatusRows.Rows.Add("3001 1of2", "5120", "Marina", "Phase 1", 12, 2, new DateTime(2026, 4, 3), 2.0, 1.0, Zip.ZipData("Casement 24x48"));
+            foreach (string name in new[] { "Status", "Status by date" })
+                m_oData.ScheduleReports.Add(new SchedulerActiveReport { Name = name, ReportType = SchedulerActiveReportTypes.StatusReport, RecordSetPattern = "/StatusReport/Order" });
+
+            using (Form report = (Form)m_oWindow.OpenScreen("Reports/Status Report"))
+            {
+                Find<ComboBox>(report, "comboBoxStatus").SelectedIndex = 1;
+                Find<ListView>(report, "listViewClients").Items[0].Checked = true;
+                Find<Button>(report, "btnSearch").PerformClick();
+                List<string> said = new List<string>();
+                said.AddRange(MessageBoxCloser.Answer(Find<Button>(report, "btnOK").PerformClick, dialog =>
+                {
+                    if (dialog is ReportChooser)
+                        said.AddRange(MessageBoxCloser.Answer(dialog.Controls.OfType<FlowLayoutPanel>().Single().Controls.OfType<Button>().Single(b => b.Text == "Print").PerformClick, print => DialogResult.Cancel));
+                    return DialogResult.Cancel;
+                }));
+
+                // The chooser, then the print dialog; the error for a missing data file or report was shown when the print dialog was cancelled.
+                Assert.Equal(new[] { "Choose Reports", "Print" }, said.Distinct().OrderBy(s => s));
+            }
+        }
+
+        [Fact]
         public void TheAdvancedStatusReportSearchesTheChosenSalesOrderStatusesOfTheCheckedClientsInTheOrderDateRange()
         {
             m_oData.Customers.Add(new Clients { ClientID = Guid.NewGuid(), IntegrationID = "C-7", ClientName = "Harbor Homes" });
