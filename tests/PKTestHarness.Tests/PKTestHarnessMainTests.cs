@@ -205,6 +205,29 @@ namespace PKTestHarness.Tests
         }
 
         [Fact]
+        public void TheTakeoffDataWindowShowsEachFieldApartWithItsLabel()
+        {
+            MakeClientFolder();
+            PKToolsConfig config;
+            clsApplicationObject appObject;
+            Assert.True(PKToolsStartupHelper.BeforeMainForm(new[] { "demo", "secret" }, PKToolsConfig.PKTools.PKTestHarness, null, "", "", "", "", "", out config, out appObject));
+            using (FormNewTestHarness form = new FormNewTestHarness(config, appObject, null, default(ZALDETIA.PKTesting.TestHarnessExecutionMode), null))
+            {
+                form.Show();
+                Control[] fields = null;
+                // New Line > Touch Quote Line: the takeoff data asked for the line (cancelled here).
+                Click(form, "touchQuoteLineToolStripMenuItem", f =>
+                {
+                    fields = f.Controls.Cast<Control>().ToArray();
+                    return DialogResult.Cancel;
+                });
+                Assert.NotEmpty(fields);
+                Assert.Equal(new string[0], fields.Where(a => fields.Any(b => a != b && a.Bounds.IntersectsWith(b.Bounds))).Select(c => c.Name).ToArray());
+                Assert.Equal(new string[0], fields.Where(c => (c is Label || c is Button || c is CheckBox) && string.IsNullOrEmpty(c.Text)).Select(c => c.Name).ToArray());
+            }
+        }
+
+        [Fact]
         public void ALineFromATestCaseIsRefusedOverTheLocalDatabase()
         {
             MakeClientFolder();
