@@ -24,6 +24,14 @@ namespace PKTestHarness.Tests
         }
 
         [Fact]
+        public void ALineUpdatedToTheLatestPKStillGivesItsQuestionSnapshots()
+        {
+            // The configurator hands the updated line back serialized; it stays a window and door line.
+            m_oLine.Click("menuItemUpdatePK");
+            Assert.Contains("<AnswerName>WHITE</AnswerName>", m_oLine.Click("mnuQuestionSnapshotsGenerate").Single());
+        }
+
+        [Fact]
         public void CompareQuestionSnapshotsReportsTheAnswersThatDiffer()
         {
             string snapshots = m_oLine.Click("mnuQuestionSnapshotsGenerate").Single();

@@ -105,7 +105,7 @@ namespace TormeVex.Quotation
         }
 
         /// <summary>
-        /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields, its number lock, source line, return state, stop type and filter rule version as attributes (its drawing's primes in base64), a
+        /// &lt;LineItemMaster ID=".." ...&gt; with the line's fields, its number lock, source line, return state, stop type, configurator class and filter rule version as attributes (its drawing's primes in base64), a
         /// &lt;Drawing Name=".."/&gt; per drawing file, a &lt;LineItem ID=".." ...&gt; per line item (its place in its unit group, source line item, quantity, cancel state, configurator type and ID, special order flag, product and category codes, prices, modifiers, discounts, room, limitations, notes, charges, flags, drawing and BOM
         /// too, its sub-lines nested) and nested sub-lines.
         /// </summary>
@@ -142,6 +142,7 @@ namespace TormeVex.Quotation
             master.SetAttribute("ReturnLIM", XmlConvert.ToString((int)ReturnLIM));
             master.SetAttribute("CentralizedProductFilterRuleVersion", XmlConvert.ToString(CentralizedProductFilterRuleVersion));
             master.SetAttribute("StopType", XmlConvert.ToString((int)StopType));
+            master.SetAttribute("ConfiguratorClass", XmlConvert.ToString((int)ConfiguratorClass));
             WriteDrawing(master, SerializedDrawingPrimes);
             foreach (string drawing in DrawingFileNames)
             {
@@ -281,6 +282,8 @@ namespace TormeVex.Quotation
                 StopType = (StopTypeEnum)XmlConvert.ToInt32(master.GetAttribute("StopType"));
             if (master.HasAttribute("CentralizedProductFilterRuleVersion"))
                 CentralizedProductFilterRuleVersion = XmlConvert.ToInt32(master.GetAttribute("CentralizedProductFilterRuleVersion"));
+            if (master.HasAttribute("ConfiguratorClass"))
+                ConfiguratorClass = (ConfiguratorClasses)XmlConvert.ToInt32(master.GetAttribute("ConfiguratorClass"));
             SerializedDrawingPrimes = ReadDrawing(master);
             LineItems.Clear();
             DrawingFileNames.Clear();

@@ -154,6 +154,7 @@ namespace WeltaRia.BusinessLogic
                 InitialConfigurationMethod = configurationMethod,
                 UnitConfiguration = windowGroup.GetSerialization(false, false, pkVersion, new PKSerializationParams()),
                 TouchQuote = sourceLIM.TouchQuote,
+                ConfiguratorClass = sourceLIM.ConfiguratorClass,
             };
 
             // A next minor number of 1 numbers each item by its place in the group; any other
