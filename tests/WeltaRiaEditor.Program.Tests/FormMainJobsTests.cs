@@ -143,6 +143,32 @@ namespace WeltaRiaEditor.Program.Tests
         }
 
         [Fact]
+        public void ALockAnotherUserHoldsIsNamedWhenTheWindowGroupsDimensionsOpen()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["AddLock"] = new LockResult(false, 12, LockTypes.Layout_Window, Guid.NewGuid(), "jane", DateTime.Now);
+            FormMain form = Open(dataAccess);
+            Exception thrown = null;
+            List<string> said = Click(form, "menuItemWindowGroup", f =>
+            {
+                if (!(f is frmWindowGroup))
+                    return DialogResult.OK;
+                f.BeginInvoke((Action)(() =>
+                {
+                    try { ((Button)f.Controls.Find("butDimensions", true)[0]).PerformClick(); }
+                    catch (Exception ex) { thrown = ex; }
+                    f.DialogResult = DialogResult.Cancel;
+                }));
+                return DialogResult.None;
+            });
+            // The lock's failure names its type, holder and ID; the dimensions stay closed.
+            Assert.Null(thrown);
+            Assert.StartsWith("The record could not be locked. The Layout_Window (ID 12) is locked by user ", said.Last());
+            Assert.Contains("(jane)", said.Last());
+            Close(form);
+        }
+
+        [Fact]
         public void AboutShowsTheNameAndVersion()
         {
             FormMain form = Open(new EditorMemory.MemoryDataAccess());
