@@ -148,7 +148,7 @@ namespace ZALDETIA.Autoloader
                         ZipType = (ZipTypes)int.Parse(file.GetAttribute("zip"))
                     });
                 bool pkUpdate = oAutoloaderLib.CheckManifestNode(AutoloaderLib.Shared.NodeTypes.PK);
-                if (alFiles.Count == 0 && !pkUpdate)
+                if (alFiles.Count == 0 && !pkUpdate && manifest.SelectNodes(ConfiguratorTypes).Count == 0)
                     return (int)AutoLoaderCheckExistingRegistryReturnCode.NoUpdatesNeeded;
 
                 AutoloaderStatus status = new AutoloaderStatus(oAutoloaderLib.BrandingConfiguration, RootDirectory + @"\Images");
@@ -169,7 +169,8 @@ namespace ZALDETIA.Autoloader
                 bool updated = false;
                 try
                 {
-                    updated = GetApplicationFiles(m_oALThreadHelper, true) && AddNewConfigurators(manifest) && (!pkUpdate || GetPKData(m_oALThreadHelper));
+                    updated = GetApplicationFiles(m_oALThreadHelper, true) && AddNewConfigurators(manifest) && (!pkUpdate || GetPKData(m_oALThreadHelper))
+                        && UpdateConfigurators(manifest);
                 }
                 finally
                 {
@@ -441,12 +442,34 @@ namespace ZALDETIA.Autoloader
         {
             if (!oAutoloaderLib.CheckManifestNode(AutoloaderLib.Shared.NodeTypes.Configurator))
                 return true;
-            foreach (XmlElement configurator in manifest.SelectNodes("/AutoloaderManifest/Configurators/ConfiguratorType[@action='" + ConfiguratorAction.New + "']"))
+            foreach (XmlElement configurator in manifest.SelectNodes(ConfiguratorTypes + "[@action='" + ConfiguratorAction.New + "']"))
                 if (!oAutoloaderLib.AddNewConfigurator(new AutoloaderLib.ConfiguratorStruct { ConfiguratorID = new Guid(configurator.GetAttribute("id")),
                     ConfiguratorNewVersion = int.Parse(configurator["Version"].GetAttribute("newversion")), WorkingPath = configurator["Version"].GetAttribute("workingpath"),
                     PKNewVersion = int.Parse(configurator["PKVersion"].GetAttribute("newversion")) }))
                     return false;
             UpdateManifestNode(AutoloaderLib.Shared.NodeTypes.Configurator);
+            return true;
+        }
+
+        private const string ConfiguratorTypes = "/AutoloaderManifest/Configurators/ConfiguratorType";
+
+        /// <summary>
+        /// The manifest's other configurator actions, after the PK: an edited one takes the server's names (008's EditConfigurator),
+        /// an updated one its Versions row of the new PK version as its current version (008's UpdateConfiguratorPKVersion, which
+        /// logs a version not installed). Nothing called them, so the local row kept its old name and version, and each run listed it again.
+        /// </summary>
+        private bool UpdateConfigurators(XmlDocument manifest)
+        {
+            foreach (XmlElement configurator in manifest.SelectNodes(ConfiguratorTypes))
+            {
+                AutoloaderLib.ConfiguratorStruct oCS = new AutoloaderLib.ConfiguratorStruct { ConfiguratorID = new Guid(configurator.GetAttribute("id")),
+                    ConfiguratorName = configurator.GetAttribute("name"), SecondaryConfiguratorName = configurator.GetAttribute("secondaryconfiguratorname"),
+                    SecondaryClassName = configurator.GetAttribute("secondaryclassname"), PKNewVersion = int.Parse(configurator["PKVersion"].GetAttribute("newversion")) };
+                if (configurator.GetAttribute("action") == ConfiguratorAction.Edit.ToString() && !oAutoloaderLib.EditConfigurator(oCS))
+                    return false;
+                if (configurator.GetAttribute("action") == ConfiguratorAction.UpdateVersion.ToString())
+                    oAutoloaderLib.UpdateConfiguratorPKVersion(oCS);
+            }
             return true;
         }
 

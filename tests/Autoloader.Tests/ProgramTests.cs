@@ -285,6 +285,33 @@ namespace ZALDETIA.Autoloader.Tests
         }
 
         [Fact]
+        public void Run_OnAConfiguratorTheServerRenamedAndUpdated_TakesItsNameThenItsNewPKAsCurrent()
+        {
+            // A day after its configurator was added, the server has renamed it and holds PK 13 (a version of its own); the files
+            // are current. The next run lists it as edited (a name change wins) and fetches the PK; the one after lists it as
+            // updated, with nothing else to do; the next lists it no more and finds no update.
+            File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "same");
+            ServeConfigurator();
+            WriteZip(Path.Combine(m_sData, "Braberen", "Configurators", "DR", "pk12", "pk12.zip"), "ParadigmPlus.db3", "main");
+            WriteZip(Path.Combine(m_sData, "Braberen", "Configurators", "DR", "pk13", "pk13.zip"), "ParadigmPlus.db3", "main13");
+            Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "same", false, 1, new string[0]));
+            File.WriteAllText(Path.Combine(m_sData, "Configurators.xml"), "<Configurators><Configurator ID=\"" + AutoloaderLib.AutoloaderLib.CONFIGURATOR_ID + "\" Name=\"Doors and Windows\" VersionID=\""
+                + Guid.NewGuid() + "\" Version=\"4\" WorkingPath=\"Configurators\\DR\" PKVersion=\"13\" SecondaryName=\"\" SecondaryClass=\"\" /></Configurators>");
+            string runs = string.Empty;
+            for (int i = 0; i < 3; i++)
+            {
+                File.Delete(Path.Combine(m_sRoot, "AutoloaderManifest.xml"));
+                runs += Run("secret", "same", false, 1, new string[0])[0] + ":";
+                System.Xml.XmlDocument manifest = new System.Xml.XmlDocument();
+                if (File.Exists(Path.Combine(m_sRoot, "AutoloaderManifest.xml")))
+                    manifest.Load(Path.Combine(m_sRoot, "AutoloaderManifest.xml"));
+                runs += string.Concat(manifest.SelectNodes("//ConfiguratorType/@action").Cast<System.Xml.XmlAttribute>().Select(a => a.Value)) + ";";
+            }
+            Assert.Equal("0:Edit;0:UpdateVersion;5:;", runs);
+            Assert.Equal(13, new AutoloaderLib.AutoloaderLib(m_sRoot).GetCurrentPKVersion(0));
+        }
+
+        [Fact]
         public void Run_ForAUserOfOneBrand_GetsTheMainPKAndThatBrandsPKOnly()
         {
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "old");
