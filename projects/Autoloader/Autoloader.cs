@@ -455,8 +455,8 @@ namespace ZALDETIA.Autoloader
 
         /// <summary>
         /// The manifest's other configurator actions, after the PK: an edited one takes the server's names (008's EditConfigurator),
-        /// an updated one its Versions row of the new PK version as its current version (008's UpdateConfiguratorPKVersion, which
-        /// logs a version not installed). Nothing called them, so the local row kept its old name and version, and each run listed it again.
+        /// the Autoloader's own configurator, updated, its Versions row of the new PK version as its current version (008's
+        /// UpdateConfiguratorPKVersion, which logs a version not installed). Nothing called them, so the local row kept its old name and version, and each run listed it again.
         /// </summary>
         private bool UpdateConfigurators(XmlDocument manifest)
         {
@@ -467,7 +467,9 @@ namespace ZALDETIA.Autoloader
                     SecondaryClassName = configurator.GetAttribute("secondaryclassname"), PKNewVersion = int.Parse(configurator["PKVersion"].GetAttribute("newversion")) };
                 if (configurator.GetAttribute("action") == ConfiguratorAction.Edit.ToString() && !oAutoloaderLib.EditConfigurator(oCS))
                     return false;
-                if (configurator.GetAttribute("action") == ConfiguratorAction.UpdateVersion.ToString())
+                // 008's member points the Autoloader's own configurator's row at the version found: it is called for that one alone
+                // (another configurator's version took its place).
+                if (configurator.GetAttribute("action") == ConfiguratorAction.UpdateVersion.ToString() && oCS.ConfiguratorID == ConfiguratorID)
                     oAutoloaderLib.UpdateConfiguratorPKVersion(oCS);
             }
             return true;

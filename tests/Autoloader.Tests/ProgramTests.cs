@@ -69,6 +69,9 @@ namespace ZALDETIA.Autoloader.Tests
         {
             int port = SoapService.FreePort();
             Directory.CreateDirectory(Path.Combine(m_sRoot, "cache"));
+            // 008's ParseConfigFile leaves its reader of autoloader.config open until it is finalized, and Mono refuses to rewrite an open file.
+            GC.Collect();
+            GC.WaitForPendingFinalizers();
             WriteConfig(port, " GlobalCacheLocation=\"" + Path.Combine(m_sRoot, "cache") + "\" WebHostingServer=\"http://127.0.0.1:" + port + "\"" + settings);
             foreach (string file in new[] { "BlankBraberen.sdf", "DBSchemaUpdater.xml" })
                 File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, file), Path.Combine(m_sRoot, file), true);
@@ -289,25 +292,28 @@ namespace ZALDETIA.Autoloader.Tests
         {
             // A day after its configurator was added, the server has renamed it and holds PK 13 (a version of its own); the files
             // are current. The next run lists it as edited (a name change wins) and fetches the PK; the one after lists it as
-            // updated, with nothing else to do; the next lists it no more and finds no update.
+            // updated, with nothing else to do; the next lists it no more. Another configurator's new version (which no member
+            // records, so each run lists it) leaves the Autoloader's own configurator at its own version.
             File.WriteAllText(Path.Combine(m_sRoot, "a.txt"), "same");
             ServeConfigurator();
+            string windows = "<Configurator ID=\"" + Guid.NewGuid() + "\" Name=\"Windows\" Type=\"5\" VersionID=\"" + Guid.NewGuid() + "\" WorkingPath=\"Configurators\\WN\" PKVersion=\"12\" SecondaryName=\"\" SecondaryClass=\"\" Version=";
+            File.WriteAllText(Path.Combine(m_sData, "Configurators.xml"), File.ReadAllText(Path.Combine(m_sData, "Configurators.xml")).Replace("</", windows + "\"1\" /></"));
             WriteZip(Path.Combine(m_sData, "Braberen", "Configurators", "DR", "pk12", "pk12.zip"), "ParadigmPlus.db3", "main");
             WriteZip(Path.Combine(m_sData, "Braberen", "Configurators", "DR", "pk13", "pk13.zip"), "ParadigmPlus.db3", "main13");
             Assert.Equal(new[] { (int)AutoLoaderCheckExistingRegistryReturnCode.Success }, Run("secret", "same", false, 1, new string[0]));
             File.WriteAllText(Path.Combine(m_sData, "Configurators.xml"), "<Configurators><Configurator ID=\"" + AutoloaderLib.AutoloaderLib.CONFIGURATOR_ID + "\" Name=\"Doors and Windows\" VersionID=\""
-                + Guid.NewGuid() + "\" Version=\"4\" WorkingPath=\"Configurators\\DR\" PKVersion=\"13\" SecondaryName=\"\" SecondaryClass=\"\" /></Configurators>");
+                + Guid.NewGuid() + "\" Version=\"4\" WorkingPath=\"Configurators\\DR\" PKVersion=\"13\" SecondaryName=\"\" SecondaryClass=\"\" />" + windows + "\"2\" /></Configurators>");
             string runs = string.Empty;
             for (int i = 0; i < 3; i++)
             {
                 File.Delete(Path.Combine(m_sRoot, "AutoloaderManifest.xml"));
                 runs += Run("secret", "same", false, 1, new string[0])[0] + ":";
                 System.Xml.XmlDocument manifest = new System.Xml.XmlDocument();
-                if (File.Exists(Path.Combine(m_sRoot, "AutoloaderManifest.xml")))
-                    manifest.Load(Path.Combine(m_sRoot, "AutoloaderManifest.xml"));
-                runs += string.Concat(manifest.SelectNodes("//ConfiguratorType/@action").Cast<System.Xml.XmlAttribute>().Select(a => a.Value)) + ";";
+                manifest.Load(Path.Combine(m_sRoot, "AutoloaderManifest.xml"));
+                runs += string.Concat(manifest.SelectNodes("//ConfiguratorType[@id='" + new Guid(AutoloaderLib.AutoloaderLib.CONFIGURATOR_ID) + "']/@action")
+                    .Cast<System.Xml.XmlAttribute>().Select(a => a.Value)) + ";";
             }
-            Assert.Equal("0:Edit;0:UpdateVersion;5:;", runs);
+            Assert.Equal("0:Edit;0:UpdateVersion;0:;", runs);
             Assert.Equal(13, new AutoloaderLib.AutoloaderLib(m_sRoot).GetCurrentPKVersion(0));
         }
 
