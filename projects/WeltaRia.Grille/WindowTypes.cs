@@ -511,6 +511,7 @@ namespace WeltaRia
         Rectangle_With_Radius_Top_Corners,
         Rectangle_with_Triangle,
         RectangleWithDoubleRoundedCorner,
+        DORectangleProfile = Rectangular,  // the rectangle's daylight opening, as 223's gothic drawing names the shape its filtering takes as Rectangle
         Rectangle = Rectangular,  // the product database's name of the one value; declared last, so that Mono prints it
         RectDoubleSlider = RectangleWithDoubleRoundedCorner + 2,  // the numbers after it stay
         RectLeft_Isoceles_Triangle,
@@ -875,8 +876,7 @@ namespace WeltaRia
         DOHorseshoe2ArcProfile,
         DOHorseshoe3ArcProfile,
         DOMotorArchProfile,
-        DORectangleProfile,
-        DOSemiCircleProfile,
+        DOSemiCircleProfile = DOMotorArchProfile + 2,  // the numbers after it stay
         DOSemiCircleSingleLiteProfile,
         DOSemiCircleSixSectionProfile,
         DOSemiEarlyGothicProfile,
