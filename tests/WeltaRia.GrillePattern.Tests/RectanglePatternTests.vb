@@ -403,6 +403,32 @@ Public Class RectanglePatternTests
         Assert.Equal(TormeVex.AnsweredBy.User, numberWide.AnsweredBy)
     End Sub
 
+    ''' <summary>A brand's library whose custom conditions (library 200's CustomCondition) hold for a vinyl double hung.</summary>
+    Private Class VinylDoubleHungLibrary
+        Inherits TestLibrary
+
+        Public Overrides Function RunPKLibraryClassFunction(ByVal LibraryID As Integer, ByVal ClassName As String, ByVal FunctionName As String, ByVal ParamArray Parameters() As Object) As Object
+            Return FunctionName = "CustomCondition" AndAlso {"IsDoubleHung", "IsVinyl"}.Contains(CStr(Parameters(0)))
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub TheStandardDivisionTakesTheDefaultLitesOfTheProductAndGlassSize()
+        Dim pattern = LoadPattern("1301", 24, 30)
+        pattern.LibraryObject = New VinylDoubleHungLibrary With {.DataAccess = pattern.DataAccess}
+        pattern.window.LibraryObject = pattern.LibraryObject
+        ' Initialized again over the brand's library, as the data load initializes a pattern over the window's library.
+        pattern.Initialize()
+        Dim division = pattern.glass(0).Questions("Grille Division Type")
+        ' As the grille wizard answers the pane's division with the standard one.
+        pattern.TrackQuestionChange(division, division.Answers("Typical"))
+        pattern.ApplyLayout()
+
+        ' GP1301's vinyl double hung table: 3 wide up to a 31 7/16 wide glass, 3 high from 27 1/4 to 30 1/4 high.
+        Assert.Equal({"3", "3"}, {"Number Wide", "Number High"}.Select(Function(name) pattern.glass(0).Questions(name).CurrentAnswer.BackendName))
+        Assert.Equal(4, pattern.GrilleBars.Count)
+    End Sub
+
     <Fact>
     Public Sub LaysNoBarsOverAGlassOfNegativeSize()
         Dim pattern = LoadPattern("1325", 20, 30)
