@@ -5,8 +5,8 @@ Imports Xunit
 
 Public Class PrairiePatternTests
 
-    Private Shared Function LoadPrairie(horizontalBars As String, verticalBars As String) As AGrillePattern
-        Return RectanglePatternTests.LoadPattern("1302", 24, 36, "Horizontal Bars=" & horizontalBars & "|Top & Bottom|Top Only|Bottom Only|Centered|None",
+    Private Shared Function LoadPrairie(horizontalBars As String, verticalBars As String, Optional id As String = "1302", Optional width As Single = 24) As AGrillePattern
+        Return RectanglePatternTests.LoadPattern(id, width, 36, "Horizontal Bars=" & horizontalBars & "|Top & Bottom|Top Only|Bottom Only|Centered|None",
                                                  "Vertical Bars=" & verticalBars & "|Left & Right|Left Only|Right Only|Centered|None",
                                                  "Horizontal Bar Daylight Opening=4", "Vertical Bar Daylight Opening=4", "Ladder Count=1", "Number of Spokes=0",
                                                  "Support Bars=None", "Full Horizontal Bar=No", "Full Vertical Bar=No", "Frank Lite Size=0", "Octagon Pattern Type=None")
@@ -28,6 +28,20 @@ Public Class PrairiePatternTests
         pattern.ApplyLayout()
         Dim bar = Assert.Single(pattern.GrilleBars)
         Assert.Equal({0.0F, 32.0F, 24.0F, 32.0F}, {bar.DrawStartX, bar.DrawStartY, bar.DrawEndX, bar.DrawEndY}, New SingleComparer)
+    End Sub
+
+    <Fact>
+    Public Sub ANarrowEdgeLadderOverAnOpeningWiderThan48TakesOneSupportDivision()
+        ' GP1303 on the narrow edge ladder application: 60 wide less its side ladders (4 each) and a bar leaves 51.25, past 48.
+        For Each size In {New With {.Width = 60.0F, .Wide = "1"}, New With {.Width = 36.0F, .Wide = "0"}}
+            Dim pattern = LoadPrairie("Top & Bottom", "Left & Right", "1303", size.Width)
+            pattern.window.Grilleapp.GAI = 1  ' GrilleApplication.ApplicationType.NarrowEdgeLadder
+            pattern.ApplyLayout()
+
+            Dim numberWide = pattern.glass(0).Questions("Number Wide")
+            Assert.Equal(size.Wide, numberWide.CurrentAnswer.BackendName)
+            Assert.False(numberWide.Visible)
+        Next
     End Sub
 
     Private Class SingleComparer
