@@ -14,9 +14,9 @@ Public Class SunburstPatternTests
         Return LoadSunburst(id, pane, spokes)
     End Function
 
-    Private Shared Function LoadSunburst(id As String, pane As Glass, spokes As Integer) As AGrillePattern
-        Return RectanglePatternTests.LoadPattern(id, pane, "Number of Spokes=" & spokes, "Number Of Radius Bars=0", "Lower Rectangle Pattern=No|Yes",
-                                                 "Spoke Configuration=Spokes", "Hub Type=None|Open Hub|Closed Hub", "Standard Hub Type=None", "Radius Bar Type=None",
+    Private Shared Function LoadSunburst(id As String, pane As Glass, spokes As Integer, Optional otherSpokes As String = "") As AGrillePattern
+        Return RectanglePatternTests.LoadPattern(id, pane, "Number of Spokes=" & spokes & otherSpokes, "Number Of Radius Bars=0|1|2", "Lower Rectangle Pattern=No|Yes",
+                                                 "Spoke Configuration=Spokes", "Hub Type=None|Open Hub|Closed Hub|Split Hub|Solid Hub", "Standard Hub Type=None", "Radius Bar Type=None",
                                                  "Scallop Configuration=None", "Springline Type=None", "Horizontal Bars=None", "Internal Spacers=No|Yes",
                                                  "Standard Number of Spokes=" & spokes, "Standard Number of Radius Bars=0", "Rectangle Shape Type=None",
                                                  "Additional Rectangle Options=None", "Lower Rectangle Specify Type=None", "Grille Config String= ",
@@ -84,6 +84,24 @@ Public Class SunburstPatternTests
         Dim verticals = pattern.GrilleBars.Where(Function(b) b.GrilleBarType = GrilleBarTypes.Vertical AndAlso b.DrawStartY = 0).OrderBy(Function(b) b.DrawStartX)
         Assert.Equal({19.875F, 40.125F}, verticals.Select(Function(b) b.DrawStartX))
         Assert.All(verticals, Sub(b) Assert.Equal(30.0F, b.DrawEndY))
+    End Sub
+
+    <Fact>
+    Public Sub AHalfRoundOffersOneToEightSpokes()
+        Dim pane As New Glass With {.DOWidth = 40, .DOHeight = 20, .Width = 40, .Height = 20, .GlassShape = WindowTypes.Forgent_Half_Round}
+        pane.DOSegments.AddLineSegment(40, 0, 0, 0)
+        pane.DOSegments.Add(New RadiusSegment(20, 20, 0, CSng(Math.PI), CSng(-Math.PI)))
+        Dim pattern = LoadSunburst("1310", pane, 3, "|1|2|4|5|6|7|8|12|16")
+
+        Dim spokes = pattern.glass(0).Questions("Number of Spokes")
+        ' Each answer's value is its count, as the data load reads it; then the pattern is laid out again.
+        For Each answer As Answer In spokes.Answers
+            answer.FloatValue = CSng(answer.BackendName)
+        Next
+        pattern.ApplyLayout()
+
+        ' GP1310's spoke counts by the pane's shape: a half round takes one to eight.
+        Assert.Equal({1, 2, 3, 4, 5, 6, 7, 8}, spokes.Answers.Cast(Of Answer).Where(Function(a) a.Visible).Select(Function(a) CInt(a.FloatValue)).OrderBy(Function(n) n))
     End Sub
 
 End Class
