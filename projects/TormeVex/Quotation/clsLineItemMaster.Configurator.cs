@@ -12,19 +12,6 @@ namespace TormeVex.Quotation
             get { return GetAllLineItems().Select(item => item.Number).DefaultIfEmpty(0).Max(); }
         }
 
-        /// <summary>Whether the line was booked: its first line item has an order date (the session's rule; StartOrderDate is its product group's).</summary>
-        public bool LineItemWasBooked()
-        {
-            return FirstLineOrNull != null && FirstLineOrNull.OrderDate != System.DateTime.MinValue;
-        }
-
-        /// <summary>The special order status of the master's first line item that has one.</summary>
-        public SpecialOrderStatus GetSpecialStatus()
-        {
-            clsLineItem special = GetAllLineItems().FirstOrDefault(item => item.specialOrderStatus != SpecialOrderStatus.None);
-            return special != null ? special.specialOrderStatus : SpecialOrderStatus.None;
-        }
-
         /// <summary>
         /// The master takes the stock unit it matches and its line items the stock units that
         /// go with it, in order (none clears them).
@@ -57,6 +44,23 @@ namespace TormeVex.Quotation
         {
             if (UnitConfiguration == null)
                 UnitConfiguration = string.Empty;
+        }
+    }
+
+    /// <summary>The line's state as 172 and the session read it, on a line that may be null (172's quick code edits a new group with none): no line is not booked and no special order, as a new line.</summary>
+    public static class LineItemMasterStatus
+    {
+        /// <summary>Whether the line was booked: its first line item has an order date (the session's rule; StartOrderDate is its product group's).</summary>
+        public static bool LineItemWasBooked(this clsLineItemMaster line)
+        {
+            return line?.FirstLineOrNull != null && line.FirstLineOrNull.OrderDate != System.DateTime.MinValue;
+        }
+
+        /// <summary>The special order status of the master's first line item that has one.</summary>
+        public static SpecialOrderStatus GetSpecialStatus(this clsLineItemMaster line)
+        {
+            clsLineItem special = line?.GetAllLineItems().FirstOrDefault(item => item.specialOrderStatus != SpecialOrderStatus.None);
+            return special != null ? special.specialOrderStatus : SpecialOrderStatus.None;
         }
     }
 }
