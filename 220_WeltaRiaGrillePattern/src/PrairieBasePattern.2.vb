@@ -17,7 +17,7 @@ Imports WeltaRia.GPatternLibrary
 Imports WeltaRia.Grilles4CommonLibrary
 Imports ZALDETIA.VisualBasic6DotNetLibrary
 Imports WeltaRia.DrawingShapesLibrary
-Imports WeltaRia.DrawSurroundRoutines
+Imports WeltaRia.GrillePattern.DrawSurroundRoutines
 Imports WeltaRia.CompCommonRoutines
 Imports WeltaRia.Grilles4BusinessLogic
 

@@ -6,10 +6,14 @@ Imports Xunit
 Public Class PrairiePatternTests
 
     Private Shared Function LoadPrairie(horizontalBars As String, verticalBars As String, Optional id As String = "1302", Optional width As Single = 24) As AGrillePattern
-        Return RectanglePatternTests.LoadPattern(id, width, 36, "Horizontal Bars=" & horizontalBars & "|Top & Bottom|Top Only|Bottom Only|Centered|None",
+        Return RectanglePatternTests.LoadPattern(id, width, 36, PrairieQuestions(horizontalBars, verticalBars))
+    End Function
+
+    Private Shared Function PrairieQuestions(horizontalBars As String, verticalBars As String) As String()
+        Return {"Horizontal Bars=" & horizontalBars & "|Top & Bottom|Top Only|Bottom Only|Centered|None",
                                                  "Vertical Bars=" & verticalBars & "|Left & Right|Left Only|Right Only|Centered|None",
                                                  "Horizontal Bar Daylight Opening=4", "Vertical Bar Daylight Opening=4", "Ladder Count=1", "Number of Spokes=0",
-                                                 "Support Bars=None", "Full Horizontal Bar=No", "Full Vertical Bar=No", "Frank Lite Size=0", "Octagon Pattern Type=None")
+                                                 "Support Bars=None", "Full Horizontal Bar=No", "Full Vertical Bar=No", "Frank Lite Size=0", "Octagon Pattern Type=None"}
     End Function
 
     <Fact>
@@ -42,6 +46,18 @@ Public Class PrairiePatternTests
             Assert.Equal(size.Wide, numberWide.CurrentAnswer.BackendName)
             Assert.False(numberWide.Visible)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub ARoundPaneIsFilteredThroughTheGrillePatternsOwnSurroundRoutines()
+        ' 220's question filtering imports 218's DrawSurroundRoutines for its comp segments; bound to the PK library's
+        ' (027), a one-arc circle threw NullReferenceException in its GetSettings and the pattern never loaded.
+        Dim pane As New Glass With {.DOWidth = 24, .DOHeight = 24, .Width = 24, .Height = 24, .GlassShape = WindowTypes.Circle}
+        pane.DOSegments.AddRadiusSegment(12, 12, 12, 0, CSng(2 * Math.PI))
+        Dim pattern = RectanglePatternTests.LoadPattern("1302", pane, PrairieQuestions("Top Only", "None"))
+        pattern.ApplyLayout()
+
+        Assert.True(pane.Questions("Grille Division Type").Visible)
     End Sub
 
     Private Class SingleComparer
