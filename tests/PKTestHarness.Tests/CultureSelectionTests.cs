@@ -1,4 +1,6 @@
 using System;
+using System.Collections.Generic;
+using System.Linq;
 using System.Globalization;
 using System.IO;
 using System.Reflection;
@@ -34,6 +36,23 @@ namespace PKTestHarness.Tests
             finally
             {
                 Directory.Delete(folder, true);
+            }
+        }
+
+        [Fact]
+        public void TheCultureSelectorShowsItsFieldsApartWithTheirLabels()
+        {
+            using (FormCultureInfoSelector selector = new FormCultureInfoSelector(new List<string>(), null))
+            {
+                Control box = selector.Controls["gbxSettings"];
+                foreach (Control container in new[] { selector, box })
+                {
+                    Control[] fields = container.Controls.Cast<Control>().ToArray();
+                    Assert.Equal(new string[0], fields.Where(a => fields.Any(b => a != b && a.Bounds.IntersectsWith(b.Bounds))).Select(c => c.Name).ToArray());
+                    Assert.Equal(new string[0], fields.Where(c => !container.ClientRectangle.Contains(c.Bounds)).Select(c => c.Name).ToArray());
+                    Assert.Equal(new string[0], fields.Where(c => !(c is ComboBox) && string.IsNullOrEmpty(c.Text)).Select(c => c.Name).ToArray());
+                }
+                Assert.NotEqual("", selector.Text);
             }
         }
     }
