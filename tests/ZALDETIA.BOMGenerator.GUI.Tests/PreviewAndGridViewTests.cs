@@ -1,5 +1,6 @@
 using System;
 using System.Data;
+using System.Drawing;
 using System.Linq;
 using System.Reflection;
 using System.Runtime.Serialization;
@@ -87,6 +88,35 @@ namespace ZALDETIA.BOMGenerator.GUI.Tests
                 Assert.Equal(new[] { "10", "20" }, offered);
                 Assert.Equal(DialogResult.OK, form.DialogResult);
                 Assert.Equal(new[] { "20" }, form.SelectedBaseUnits.Cast<BaseUnit>().Select(u => u.ID));
+            }
+        }
+
+        /// <summary>View > Grid View's properties show each criterion of the open tab's selector whole, beside the grid of its units.</summary>
+        [Fact]
+        public void TheGridViewsPropertiesShowEveryCriterionBesideTheUnitsGrid()
+        {
+            using (var form = new frmGridViewProperties(Helper(), WeltaRiaEditor.Tests.EditorMemory.Editor(new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess())))
+            {
+                string[] hidden = null;
+                bool apart = false;
+                MessageBoxCloser.Answer(() => form.ShowDialog(), f =>
+                {
+                    var selector = Field<BaseUnitSelector>(form, "oWindowSelector");
+                    Func<Control, Rectangle> screen = c => c.RectangleToScreen(c.ClientRectangle);
+                    Func<Control, bool> shown = c =>
+                    {
+                        for (Control a = c.Parent; a != form; a = a.Parent)
+                            if (!screen(a).Contains(screen(c))) return false;
+                        return true;
+                    };
+                    Control criteria = selector.Controls.Find("tableLayoutPanelSelectionCriteria", true)[0], grid = selector.Controls.Find("dgvFilteredBaseUnits", true)[0];
+                    hidden = criteria.Controls.Cast<Control>().Where(c => !shown(c)).Select(c => c.Name).ToArray();
+                    apart = shown(grid) && !screen(criteria).IntersectsWith(screen(grid));
+                    return DialogResult.Cancel;
+                });
+
+                Assert.Equal(new string[0], hidden);
+                Assert.True(apart);
             }
         }
     }
