@@ -201,6 +201,10 @@ namespace PKTestHarness.Tests
                 Control options = form.Controls.Find("tableLayoutPanelMainOptions", true)[0];
                 // The seven rows of options (user, client, price book, brand, PK, database, data access) fit the top panel.
                 Assert.Equal(new string[0], options.Controls.Cast<Control>().Where(c => c.Bottom > options.ClientSize.Height).Select(c => c.Name).ToArray());
+                // The client's list and its search button lie apart in their cell.
+                Control client = options.Controls["panelClientBoxAndButton"], list = client.Controls["comboBoxClient"], search = client.Controls["buttonClientSearch"];
+                Assert.False(list.Bounds.IntersectsWith(search.Bounds));
+                Assert.True(client.ClientRectangle.Contains(list.Bounds) && client.ClientRectangle.Contains(search.Bounds) && ((TableLayoutPanel)options).GetColumnWidths()[1] >= client.Width);
             }
         }
 
