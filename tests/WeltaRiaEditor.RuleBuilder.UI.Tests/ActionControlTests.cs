@@ -137,6 +137,33 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Tests
         }
     
         [Fact]
+        public void ABOMValueRuleRunningAFunctionLookupShowsEachArgumentInTheGridAndSavesTheValueTyped()
+        {
+            var data = new WeltaRiaEditor.Tests.EditorMemory.MemoryDataAccess();
+            data.Answers["GetBOMVirtualFunctionParameters"] = new[] { new KeyValuePair<string, string[]>("Width", new string[0]), new KeyValuePair<string, string[]>("Height", new string[0]), new KeyValuePair<string, string[]>("Side", new[] { "Left", "Right" }) };
+            var rule = new RuleDefinition { RuleType = SimpleRuleTypes.WindowPartValue, ActionInformation = new BOMRuleAction { Action = SRActions.ConcatenateA2B, VirtualFunctionID = 3 } };
+            using (var form = new Form())
+            {
+                var control = new BOMValueActionControl();
+                control.Initialize((IEditorDataAccess)data.GetTransparentProxy());
+                control.AvailableFunctionLookups.Add(new KeyValuePair<string, string>("Mull size", "3"));
+                form.Controls.Add(control);
+                form.Show();
+                var loadErrors = new RuleDetailLoadErrorManager();
+
+                Assert.True(control.LoadRuleDetails(rule, ref loadErrors));
+                var grid = (DataGridView)control.Controls.Find("dgvLookupFunctionArguments", true)[0];
+                Assert.Equal(3, grid.Rows.Count);
+                // The argument rows lie inside the part of the grid its panel shows.
+                Assert.True(grid.Top + grid.GetRowDisplayRectangle(2, false).Bottom <= grid.Parent.ClientSize.Height);
+                grid.Rows[1].Cells["clmArgumentValue"].Value = "30";
+                var saveErrors = new RuleDetailSaveErrorManager();
+                Assert.True(control.SaveDetailsToRule(rule, ref saveErrors));
+                Assert.Equal("30", ((BOMRuleAction)rule.ActionInformation).VirtualFunctionArgs[1]);
+            }
+        }
+    
+        [Fact]
         public void ADrawingParameterRuleIncreasingItsNumericValueLoadsAndSavesAsTheIncreaseTheDescriptionsRead()
         {
             var action = new SetParameterValueDrawingRuleAction { Action = SRActions.DrawingParameterIncrease, FloatValue = 2.5f };
