@@ -1,3 +1,4 @@
+Imports WeltaRia
 Imports WeltaRia.PKLibrary
 Imports Xunit
 
@@ -58,6 +59,33 @@ Public Class LogicRuleTests
         Assert.Equal(7, New SubRoutineMutator(New FixedFunction With {.Result = 7}).RunRule())
         ' A function defined only by name (reflected) has no value of its own yet.
         Assert.Equal("Not Implemented Yet!!!", Assert.Throws(Of Exception)(Function() New FunctionLookupValueRule(New ReflectedFunctionDefinition).Value).Message)
+    End Sub
+
+    <Fact>
+    Public Sub ALogicRuleFromTheFactoryReadsAUnitsAnswerAndItsMutatorHidesAnAnswerOfTheUnit()
+        Dim unit As AWindow = New Window
+        Dim hardware As New QuestionGroup With {.BackendName = "Hardware"}
+        Dim operation As New Question With {.BackendName = "Operation", .CurrentAnswer = New Answer With {.BackendName = "Casement"}}
+        Dim lock As New Question With {.BackendName = "Lock"}
+        Dim sashLock As New Answer With {.BackendName = "Sash Lock", .Visible = True}
+        lock.Answers.Add(sashLock)
+        hardware.Questions.Add(operation)
+        hardware.Questions.Add(lock)
+        unit.QuestionGroups.Add(hardware)
+        ' The rule classes are PK library classes: the factory creates one by library ID and class name.
+        Dim isCasement = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "200", "CompareLogicRule", 0), CompareLogicRule)
+        isCasement.LeftValueRule = New FunctionLookupValueRule(New StandardFunctionDefinition(StandardFunctionDefinition.StandardFunctionNames.GetQuestionCurrentAnswerName,
+                                                                                               unit, "Hardware", "Operation", SharedLibrary.NameTypes.BackendName))
+        isCasement.RightValueRule = New StaticValueRule("Casement")
+        Dim hideSashLock As New SubRoutineMutator(New StandardFunctionDefinition(StandardFunctionDefinition.StandardFunctionNames.SetAnswerVisibility,
+                                                                                 unit, "Hardware", "Lock", "Sash Lock", False))
+
+        Assert.True(isCasement.Value)
+        Assert.Null(hideSashLock.RunRule())
+        Assert.False(sashLock.Visible)
+        ' The rule reads the unit's answer at each evaluation.
+        operation.CurrentAnswer = New Answer With {.BackendName = "Awning"}
+        Assert.False(isCasement.Value)
     End Sub
 
 End Class
