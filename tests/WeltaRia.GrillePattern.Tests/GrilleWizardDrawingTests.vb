@@ -8,7 +8,7 @@ Imports ZALDETIA.Controls.RenderControl.Primes
 Imports Xunit
 
 ''' <summary>
-''' The grille wizard's drawing (124's GrilleWizardDrawControl) of a window group whose unit has a
+''' The grille wizard (124's GrilleWizard.DoGrilles, its GrilleForm and drawing control) over a window group whose unit has a
 ''' pattern loaded through the class factory and laid out: the group draws its unit through PK
 ''' library 220's WindowDrawing, which draws each of the pattern's bars.
 ''' </summary>
@@ -61,13 +61,28 @@ Public Class GrilleWizardDrawingTests
         windowset.Windows.Add(unit)
         unit.ParentWindowset = windowset
 
-        Dim control As New GrilleWizardDrawControl
-        control.Initialize(group)
-        control.Update()
+        ' The wizard (GrilleWizard.DoGrilles) over the program's generic grille engine, one step for the pane:
+        ' while its GrilleForm is up, the form's drawing control holds what it shows; then Finish.
+        Dim engine As New clsGrilleEngine
+        engine.Steps.Add(New [Step](unit, unit.glass(0)))
+        Dim wizard As New GrilleWizard(engine)
+        Dim bars As List(Of LayerContainer) = Nothing
+        Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler timer.Tick,
+            Sub()
+                Dim form = System.Windows.Forms.Application.OpenForms.OfType(Of GrilleForm)().LastOrDefault()
+                If form Is Nothing OrElse Not form.Visible Then Return
+                timer.Stop()
+                Dim control = form.Controls.Find("grilleWizardDrawControl1", True).OfType(Of GrilleWizardDrawControl)().Single()
+                Dim shown = DirectCast(control.Controls(0), ZALDETIA.Controls.RenderControl.RenderControl).PrimeContainers
+                bars = shown.Cast(Of PrimeContainer)().SelectMany(Function(c) c.oLayers.Cast(Of LayerContainer)()).Where(Function(l) l.sLayerName = "Grilles").ToList()
+                wizard.OnBtnClick(WizardAction.Next)
+            End Sub
+        timer.Start()
+        Dim asGroup As AWindowGroup = group
+        Assert.True(wizard.DoGrilles(asGroup))
 
         ' Each bar is drawn as its outline, 3/4 wide about its centre line: the vertical bar at 10, the horizontal one at 15.
-        Dim shown = DirectCast(control.Controls(0), ZALDETIA.Controls.RenderControl.RenderControl).PrimeContainers
-        Dim bars = shown.Cast(Of PrimeContainer)().SelectMany(Function(c) c.oLayers.Cast(Of LayerContainer)()).Where(Function(l) l.sLayerName = "Grilles").ToList()
         Assert.Equal(2, bars.Count)
         Dim bounds = bars.Select(Function(l) l.oPrimes.Cast(Of DrawLine)().SelectMany(Function(d) {d.X1, d.X2})).Select(Function(xs) (Math.Round(xs.Min(), 3), Math.Round(xs.Max(), 3))).OrderBy(Function(b) b.Item2 - b.Item1).ToList()
         Assert.Equal((9.625, 10.375), bounds(0))
