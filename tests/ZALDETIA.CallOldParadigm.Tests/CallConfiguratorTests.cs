@@ -228,14 +228,24 @@ namespace ZALDETIA.CallOldParadigm.Tests
             try
             {
                 CallConfigurator callConfigurator = ConfiguratorOverABrand(folder, pkRoot);
+                // The window's second question, its glass, in a group of its own.
+                ExecuteWith(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkRoot, "pk101", "ParadigmPlus.db3")), new object[] { "@Glazing", Guid.NewGuid().ToString(),
+                    "@Glass", Guid.NewGuid().ToString(), "@Clear", Guid.NewGuid().ToString(), "@LowE", Guid.NewGuid().ToString() },
+                    "INSERT INTO QuestionGroups VALUES (@Glazing, 'Glazing', 'GLAZING', 2)",
+                    "INSERT INTO Questions VALUES (@Glass, @Glazing, 0, 0, 0, 1, 'GLASS', 0, 0, 1, 'Glass')",
+                    "INSERT INTO WindowsToQuestions VALUES (12, @Glass, 0, 'CLEAR')",
+                    "INSERT INTO Answers VALUES (@Clear, 1, 'Clear', 'CLEAR', 0, 1, 'CLEAR', '', ''), (@LowE, 1, 'Low E', 'LOWE', 25, 2, 'LOWE', '', '')",
+                    "INSERT INTO WindowQuestionsToAnswers VALUES (12, @Glass, @Clear, 0), (12, @Glass, @LowE, 0)");
                 CallConfiguratorNewParams parameters = new CallConfiguratorNewParams { LineItemMaster = new TormeVex.Quotation.clsLineItemMaster(), WindowSetID = 7 };
                 Assert.True(callConfigurator.NewLineItemMasterFromWindowSetID(parameters), parameters.ErrorMessage);
                 TormeVex.Quotation.clsLineItemMaster line = parameters.LineItemMaster;
+                Assert.Contains("<answername Value=\"Clear\" />", line.UnitConfiguration);
 
-                // The saved line is read back on the brand's classes and its window's colour answered by name.
-                NameGuidValueList answers = new NameGuidValueList { new NameGuidValue(Guid.Empty, "COLOR", "BLACK") };
+                // The saved line is read back on the brand's classes and both its window's questions answered by name.
+                NameGuidValueList answers = new NameGuidValueList { new NameGuidValue(Guid.Empty, "COLOR", "BLACK"), new NameGuidValue(Guid.Empty, "GLASS", "LOWE") };
                 Assert.True(callConfigurator.SetPKData(ref line, answers));
                 Assert.Contains("<answername Value=\"Black\" />", line.UnitConfiguration);
+                Assert.Contains("<answername Value=\"Low E\" />", line.UnitConfiguration);
                 Assert.Equal("Double Hung, Black", line.LineItems[0].Description);
                 Assert.Equal(140f, line.LineItems[0].DealerPrice);
             }
