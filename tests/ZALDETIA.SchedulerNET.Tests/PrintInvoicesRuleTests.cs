@@ -128,5 +128,34 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Null(queued.FaxNumber);
             Assert.Equal(invoice.InvoiceID, queued.ParentID);
         }
+
+        [Fact]
+        public void TheNextInvoicesFaxFormOffersNotTheAddressTypedForTheLastInvoice()
+        {
+            RecordingDataAccess config = RecordingDataAccess.Configured("");
+            NoSubreports data = new NoSubreports();
+            data.Initialize("", "", "", Guid.Empty, config.SchedulerConfiguration, null, "");
+            ZALDETIA.ApplicationObject.clsApplicationObject app = new ZALDETIA.ApplicationObject.clsApplicationObject { User = new ZALDETIA.User.clsUser(), RemoteDataAccessSQL = new Mock<ARemoteDataAccessSQL>().Object };
+            List<string> offered = new List<string>();
+            foreach (string number in new[] { "1001", "1002" })
+            {
+                TormeVex.Invoicing.Invoice invoice = new TormeVex.Invoicing.Invoice { InvoiceID = Guid.NewGuid(), InvoiceNumber = number, InvoiceMethod = (int)FaxEmailMethods.Email };
+                string file = Path.GetTempFileName();
+                File.WriteAllText(file, invoice.GenerateXML());
+                InvoiceReportingLogic logic = new InvoiceReportingLogic(new ArrayList(), true, data.SchedulerConfiguration, null, app, invoice, data);
+                logic.AddDataSourcePath(file);
+                MessageBoxCloser.Answer(() => logic.FaxReportsWithoutCreatingData(new ArrayList { new TormeVex.ActiveReport { Name = "Invoice", RecordSetPattern = "/Invoice",
+                    Definition = "<Report><Section Type=\"Detail\"><TextBox DataField=\"InvoiceNumber\" /></Section></Report>" } }), dialog =>
+                {
+                    offered.Add(dialog.Controls.OfType<TextBox>().First().Text);
+                    dialog.Controls.OfType<TextBox>().First().Text = "bills" + number + "@example.com";
+                    dialog.Controls.OfType<Button>().Single(b => b.Text == "Send").PerformClick();
+                    return DialogResult.OK;
+                });
+                File.Delete(file);
+            }
+
+            Assert.Equal("", offered[1]);
+        }
     }
 }

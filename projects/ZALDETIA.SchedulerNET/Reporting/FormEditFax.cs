@@ -14,11 +14,11 @@ namespace ZALDETIA.SchedulerNET
     /// Faxes a report: runs it over its data file (its subreports from the reports handed in), and queues it as a PDF in the server's fax queue
     /// (the fax server sends from there) with the number and header the user gives, as the e-mail
     /// address where the method (FaxEmailMethods) is Email. Shown, it asks for them; NoDisplayedFax
-    /// and SendMultipleFaxes queue the next report with the last ones given.
+    /// and SendMultipleFaxes queue the next report with the last ones given for the same parent (another parent's form offers none).
     /// </summary>
     public class FormEditFax : Form
     {
-        private static string s_sLastFaxNumber = string.Empty;
+        private static string s_sLastFaxNumber = string.Empty, s_sLastParentID;
         private readonly clsApplicationObject m_oAppObject;
         private readonly string m_sDataSourcePath, m_sDefinition, m_sRecordSetPattern, m_sParentID;
         private readonly ArrayList m_oAllReports;
@@ -49,13 +49,14 @@ namespace ZALDETIA.SchedulerNET
                 this.Icon = Icon;
             Size = new Size(350, 140);
             StartPosition = FormStartPosition.CenterParent;
-            txtFaxNumber.Text = s_sLastFaxNumber;
+            txtFaxNumber.Text = ParentID == s_sLastParentID ? s_sLastFaxNumber : string.Empty;
             txtHeader.Text = Header;
             Button send = new Button { Text = "Send", Location = new Point(164, 70) };
             Button cancel = new Button { Text = "Cancel", Location = new Point(245, 70), DialogResult = DialogResult.Cancel };
             send.Click += (s, e) =>
             {
                 s_sLastFaxNumber = txtFaxNumber.Text.Trim();
+                s_sLastParentID = m_sParentID;
                 if (QueueFax())
                     DialogResult = DialogResult.OK;
             };
@@ -65,13 +66,13 @@ namespace ZALDETIA.SchedulerNET
             CancelButton = cancel;
         }
 
-        /// <summary>Queues the fax without asking, to the number last given.</summary>
+        /// <summary>Queues the fax without asking, to the number last given for its parent.</summary>
         public void NoDisplayedFax()
         {
             QueueFax();
         }
 
-        /// <summary>Queues the fax without asking, to the number last given (one of several sent in a row).</summary>
+        /// <summary>Queues the fax without asking, to the number last given for its parent (one of several sent in a row).</summary>
         public void SendMultipleFaxes()
         {
             QueueFax();
@@ -107,9 +108,9 @@ namespace ZALDETIA.SchedulerNET
                     Header = txtHeader.Text,
                 };
                 if (m_iMethod == (int)FaxEmailMethods.Email)
-                    fax.Email = s_sLastFaxNumber;
+                    fax.Email = txtFaxNumber.Text.Trim();
                 else
-                    fax.FaxNumber = s_sLastFaxNumber;
+                    fax.FaxNumber = txtFaxNumber.Text.Trim();
                 int parentIntID;
                 if (int.TryParse(m_sParentID, out parentIntID))
                     fax.ParentIntID = parentIntID;
