@@ -28,7 +28,7 @@ namespace TenTec.Windows.iGridLib
             List<iGRow> rows = new List<iGRow>();
             foreach (DataGridViewRow row in m_oOwner.Grid.Rows)
             {
-                if (row.Selected || IsAnyCellSelected(row))
+                if (row.Selected || (m_oOwner.RowMode && IsAnyCellSelected(row)))
                 {
                     rows.Add((iGRow)row.Tag);
                 }

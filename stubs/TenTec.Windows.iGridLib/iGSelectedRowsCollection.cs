@@ -12,7 +12,8 @@ namespace TenTec.Windows.iGridLib
             m_oOwner = owner;
         }
 
-        /// <summary>The rows that are selected or hold a selected cell.</summary>
+        /// <summary>The rows that are selected, or in row mode hold a selected cell (in cell mode
+        /// selected cells select no row, as the callers' copy and delete expect).</summary>
         public int Count
         {
             get
@@ -20,7 +21,7 @@ namespace TenTec.Windows.iGridLib
                 int nCount = 0;
                 foreach (DataGridViewRow row in m_oOwner.Grid.Rows)
                 {
-                    if (row.Selected || IsAnyCellSelected(row))
+                    if (row.Selected || (m_oOwner.RowMode && IsAnyCellSelected(row)))
                     {
                         nCount++;
                     }

@@ -73,6 +73,29 @@ namespace WeltaRiaEditor.Screens.Tests
         }
 
         [Fact]
+        public void CtrlCAndCtrlVCopyTheSelectedTextCellAloneNotItsRow()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetAllTreeNodes"] = new ProductTreeNodeList { new ProductTreeNode { ID = 5, Name = "Windows" }, new ProductTreeNode { ID = 6, Name = "Doors" } };
+            dataAccess.Answers["GetMarketingText"] = new List<ProductTreeMarketingText> { new ProductTreeMarketingText(5, TormeVex.InTreeTypes.ProductTreeNode, 0, "Best seller") };
+            EditorAppObject editor = EditorMemory.Editor(dataAccess);
+            Func<Form, DialogResult> answer = f => f is TormeVex.ZALDETIAThreadBox4 ? DialogResult.None : DialogResult.OK;
+            using (var form = new FormMarketingText(editor))
+            {
+                MessageBoxCloser.Answer(() => form.Show(), answer);
+                form.Enabled = true;
+                DataGridView cells = ((iGrid)form.Controls.Find("igMarketingText", true)[0]).Controls.OfType<DataGridView>().Single();
+                MethodInfo key = typeof(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic | BindingFlags.Instance);
+                // The user picks one cell (cell selection, no row selected), copies it and pastes it one column on.
+                cells.CurrentCell = cells.Rows[0].Cells[2];
+                key.Invoke(cells, new object[] { new KeyEventArgs(Keys.Control | Keys.C) });
+                cells.CurrentCell = cells.Rows[0].Cells[3];
+                key.Invoke(cells, new object[] { new KeyEventArgs(Keys.Control | Keys.V) });
+                Assert.Equal(new object[] { 2, "Best seller", "Best seller" }, new[] { cells.Rows.Count, cells.Rows[0].Cells[2].Value, cells.Rows[0].Cells[3].Value });
+            }
+        }
+
+        [Fact]
         public void MarketingTextLoadsASeriesFamilyAndItsHeaderRowsCannotBeEdited()
         {
             var dataAccess = new EditorMemory.MemoryDataAccess();
