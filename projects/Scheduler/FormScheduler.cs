@@ -47,6 +47,11 @@ namespace ZALDETIA.SchedulerNET
                 e.Cancel = Array.Exists(OwnedForms, screen => !screen.IsDisposed);
             };
 
+            // An exception a screen leaves (its Initialize's from the menu, its Load's) reaches Application.ThreadException; with no handler,
+            // Mono, which takes this program as not interactive, ends it (Application.Exit): as WinForms does, it is shown, and Ignore goes on.
+            Application.ThreadException -= ShowThreadException;
+            Application.ThreadException += ShowThreadException;
+
             AddScreen("Schedules", "Monitor Complete Queue", () => { FormMonitorCompleteQueue form = new FormMonitorCompleteQueue(); form.Initialize(m_oDataAccess); return form; });
             AddScreen("Schedules", "Work Calendar", () => { FormWorkCalendar form = new FormWorkCalendar(); form.Initialize(m_oDataAccess); return form; });
             AddScreen("Schedules", "Data Archive", () => new FormDataArchive(m_oDataAccess, m_oConfig));
@@ -129,6 +134,13 @@ namespace ZALDETIA.SchedulerNET
             if (m_oConfig.TrackPointMassMaintenance && BaseDataAccess.GetUserSecurity(m_oAppObject.User, "MPTrackPointMassMaintenance"))
                 AddScreen("Inventory", "TrackPoint Mass Maintenance", () => new TrackPointMaintenance.FormMaintenanceMain(m_oConfig, Icon, m_oAppObject.User,
                     BaseDataAccess.GetUserSecurity(m_oAppObject.User, "MPEditPartTreeInfo"), m_oAppObject.AppConfig));
+        }
+
+        private static void ShowThreadException(object sender, System.Threading.ThreadExceptionEventArgs e)
+        {
+            using (ThreadExceptionDialog dialog = new ThreadExceptionDialog(e.Exception))
+                if (dialog.ShowDialog() == DialogResult.Abort)
+                    Application.Exit();
         }
 
         /// <summary>The entries, as "area/screen".</summary>

@@ -53,12 +53,17 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Application.DoEvents();
             }, dialog =>
             {
-                error = error ?? dialog.Controls.Find("textError", true).Single().Text;
-                return DialogResult.Cancel;
+                error = error ?? dialog.Controls.Find("textError", true).FirstOrDefault()?.Text;
+                return dialog is ThreadExceptionDialog ? DialogResult.Ignore : DialogResult.Cancel;
             });
 
-            Assert.Equal(new[] { "Error" }, dialogs);
+            Assert.Equal(2, dialogs.Count);
+            Assert.Equal("Error", dialogs[0]);
             Assert.Contains("ConnectionString", error);
+            // Its Load then fails on the templates it lacks, which Mono hands to Application.OnThreadException: the main window stays, and opens the next screen.
+            Assert.False(m_oWindow.IsDisposed);
+            using (Form queue = (Form)m_oWindow.OpenScreen("Schedules/Monitor Complete Queue"))
+                Assert.True(queue.Visible);
         }
 
         [Fact]
