@@ -52,8 +52,19 @@ namespace WeltaRia.ClientApplication
             Application.EnableVisualStyles();
             Form1 oForm = new Form1(oAppObject, oProgrammingPoints);
             oProgrammingPoints.AfterLaunchBraberen(new AfterLaunchBraberenInfo(oAppObject));
+            // An exception a handler leaves (Tools > Braberen Views without the server) reaches Application.ThreadException; with no handler,
+            // Mono, which takes this program as not interactive, ends it (Application.Exit): as WinForms does, it is shown, and Ignore goes on.
+            Application.ThreadException -= ShowThreadException;
+            Application.ThreadException += ShowThreadException;
             Application.Run(oForm);
             return 0;
+        }
+
+        private static void ShowThreadException(object sender, System.Threading.ThreadExceptionEventArgs e)
+        {
+            using (ThreadExceptionDialog dialog = new ThreadExceptionDialog(e.Exception))
+                if (dialog.ShowDialog() == DialogResult.Abort)
+                    Application.Exit();
         }
 
         /// <summary>

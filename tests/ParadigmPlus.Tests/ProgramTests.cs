@@ -83,6 +83,54 @@ namespace ParadigmPlus.Tests
         }
 
         [Fact]
+        public void AToolThatFailsWithoutTheServerIsShownAndTheClientGoesOn()
+        {
+            // Tools > Braberen Views reads the server database, which this configuration doesn't name: the exception its menu handler leaves
+            // is shown in WinForms' dialog (Ignore), and the client stays (Mono ended it).
+            string sConfig = Path.Combine(ProgramFolder, "BraberenIP.config");
+            File.WriteAllText(sConfig, File.ReadAllText(sConfig).Replace(" AllowUsageAsVendorSystem=\"true\"", ""));
+            Form1 oForm = null;
+            int iStep = 0;
+            bool bStillOpen = false;
+            EventHandler oIdle = (s, e) =>
+            {
+                oForm = oForm ?? Application.OpenForms.OfType<Form1>().FirstOrDefault(f => f.Visible);
+                if (oForm != null && iStep == 0 && ++iStep > 0)
+                {
+                    // As a click, from the window's message loop (its paint message).
+                    PaintEventHandler oClick = null;
+                    oClick = delegate { oForm.Paint -= oClick; oForm.Menu.MenuItems.Cast<MenuItem>().Single(m => m.Text == "&Tools").MenuItems[1].PerformClick(); };
+                    oForm.Paint += oClick;
+                    oForm.Invalidate();
+                }
+                else if (iStep == 2 && !Application.OpenForms.OfType<ThreadExceptionDialog>().Any() && ++iStep > 0)
+                {
+                    bStillOpen = !oForm.IsDisposed;
+                    oForm.Close();
+                }
+            };
+            Application.Idle += oIdle;
+            int iExit = -1;
+            List<string> lDialogs;
+            try
+            {
+                lDialogs = MessageBoxCloser.Answer(() => iExit = Program.Main(new[] { "demo", "s3cret" }), oDialog =>
+                {
+                    iStep = oDialog is ThreadExceptionDialog ? 2 : iStep;
+                    return oDialog is ThreadExceptionDialog ? DialogResult.Ignore : DialogResult.Cancel;
+                });
+            }
+            finally
+            {
+                Application.Idle -= oIdle;
+            }
+            Assert.Equal(3, iStep);
+            Assert.Single(lDialogs);
+            Assert.True(bStillOpen);
+            Assert.Equal(0, iExit);
+        }
+
+        [Fact]
         public void AWrongPasswordIsRefused()
         {
             // Base Camp's quiet run has no window to show why: the reason goes to the error stream.
