@@ -87,7 +87,18 @@ namespace WeltaRiaEditor
                 MessageBox.Show(terminalServicesStartupFailureMessage, applicationName);
                 return false;
             }
+            // An exception a handler of the main window leaves (a screen's server read without SQL Server) reaches Application.ThreadException; with no
+            // handler, Mono, which takes these programs as not interactive, ends them (Application.Exit): as WinForms does, it is shown, and Ignore goes on.
+            Application.ThreadException -= ShowThreadException;
+            Application.ThreadException += ShowThreadException;
             return true;
+        }
+
+        private static void ShowThreadException(object sender, ThreadExceptionEventArgs e)
+        {
+            using (ThreadExceptionDialog dialog = new ThreadExceptionDialog(e.Exception))
+                if (dialog.ShowDialog() == DialogResult.Abort)
+                    Application.Exit();
         }
 
         private static List<int> LocalBrandIDs(ZALDETIA.LocalDataAccess.clsDataAccess localDataAccess, Guid userID)

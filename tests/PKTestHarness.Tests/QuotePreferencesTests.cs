@@ -19,6 +19,7 @@ namespace PKTestHarness.Tests
         public void Dispose()
         {
             m_oClientFolder.Dispose();
+            PKToolsStartHandler.Remove();
         }
 
         [Fact]

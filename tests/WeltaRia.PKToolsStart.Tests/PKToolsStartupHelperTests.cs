@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Globalization;
 using System.IO;
+using System.Linq;
 using System.Net;
 using Xunit;
 using WeltaRia;
@@ -28,6 +29,7 @@ namespace WeltaRia.PKToolsStart.Tests
             File.Delete(Path.Combine(m_sApp, "Braberen.sdf"));
             File.Delete(Path.Combine(m_sApp, "pktools.config.enc"));
             m_oService?.Stop();
+            PKToolsStartHandler.Remove();
         }
 
         /// <summary>Runs the start in a client folder against a secure service that answers with the given result.</summary>
@@ -60,6 +62,35 @@ namespace WeltaRia.PKToolsStart.Tests
             Assert.Equal(m_sApp, appObject.AppPath);
             Assert.Contains("<userName>demo</userName>", m_lRequests[0]);
             Assert.Contains("<password>secret</password>", m_lRequests[0]);
+
+            // A main window's handler that reads the server, which this configuration doesn't name, leaves its exception: it is shown in
+            // WinForms' dialog (Ignore), and the window stays (Mono ended the program).
+            using (System.Windows.Forms.Form window = new System.Windows.Forms.Form())
+            {
+                bool painted = false, answered = false;
+                window.Paint += delegate { if (!painted && (painted = true)) appObject.RemoteDataAccessSQL.GetUsersToBrands(userID); };
+                EventHandler close = delegate
+                {
+                    if (answered && !System.Windows.Forms.Application.OpenForms.OfType<System.Windows.Forms.ThreadExceptionDialog>().Any())
+                        window.Close();
+                };
+                System.Windows.Forms.Application.Idle += close;
+                List<string> dialogs;
+                try
+                {
+                    dialogs = MessageBoxCloser.Answer(() => System.Windows.Forms.Application.Run(window), dialog =>
+                    {
+                        answered = true;
+                        return dialog is System.Windows.Forms.ThreadExceptionDialog ? System.Windows.Forms.DialogResult.Ignore : System.Windows.Forms.DialogResult.Cancel;
+                    });
+                }
+                finally
+                {
+                    System.Windows.Forms.Application.Idle -= close;
+                }
+                Assert.Single(dialogs);
+                Assert.True(window.IsDisposed);
+            }
         }
 
         [Fact]

@@ -32,6 +32,7 @@ namespace WeltaRiaEditor.Program.Tests
             File.Delete(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName));
             File.Delete(Path.Combine(m_sApp, "Braberen.sdf"));
             m_oService?.Stop();
+            PKToolsStartHandler.Remove();
         }
 
         /// <summary>FormMain over the editor's configuration and a signed-in user, shown; what its load said comes back.</summary>
@@ -159,6 +160,9 @@ namespace WeltaRiaEditor.Program.Tests
             typeof(EditorAppObject).GetProperty("ApplicationPath").SetValue(editor, AppDomain.CurrentDomain.BaseDirectory);
             dataAccess.Answers["GetPreferencesOrGlobalChangesXml"] = "<Preferences />";
             FormMain form = OpenInMemory(editor);
+            // On the main database, as the load's brand left it where the catalog answers: Pricing Profiles' closing puts that brand back, and
+            // a brand change here opens SQL Server, whose exception in a modal form's closing leaves Mono's thread on the disposed form.
+            typeof(EditorAppObject).GetField("m_oCurrentBrand", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(editor, null);
             ((ListBox)form.Controls.Find("lstWindowSets", true)[0]).DataSource = new List<WindowSet> { new WindowSet { WindowSetID = 7, stext = "Casement" } };
             var opened = new List<string>();
             string[] marketingRow = null;
