@@ -51,6 +51,7 @@ namespace TrackPointMaintenance
             // Runs first so the cell being edited is validated and committed before the row edit
             // is ended.
             this.Validate();
+            dgvItemGroups.EndEdit();
 
             if (dgvItemGroups != null && dgvItemGroups.BindingContext != null)
             {

@@ -128,6 +128,7 @@ namespace TrackPointMaintenance
         public void CommitCurrentChanges()
         {
             Validate();
+            dgvItemLocations.EndEdit();
 
             if (dgvItemLocations != null && dgvItemLocations.DataSource != null)
                 dgvItemLocations.BindingContext[dgvItemLocations.DataSource, dgvItemLocations.DataMember].EndCurrentEdit();

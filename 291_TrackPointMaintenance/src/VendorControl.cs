@@ -50,6 +50,7 @@ namespace TrackPointMaintenance
 			// Validate runs CellValidating, which sets ValidationCancel. A rejected cost then
 			// skips EndCurrentEdit, so the bad value is not pushed into the row.
 			this.Validate();
+			dgvVendor.EndEdit();
 			if (ValidationCancel == false)
 			{
 				if (dgvVendor != null && dgvVendor.BindingContext != null)

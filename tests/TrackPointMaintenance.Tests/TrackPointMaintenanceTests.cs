@@ -161,6 +161,43 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void SavingCommitsAValueStillBeingTypedInTheItemGroupsVendorsAndItemLocationsGrids()
+        {
+            DataSet ds = PartsData();
+            string[][] tabs = { new[] { "dgvItemGroups", "Name" }, new[] { "dgvVendor", "Name" }, new[] { "dgvItemLocations", "GLAccountNumber" } };
+            ds.Tables["ItemGroups"].Rows.Add(1);
+            ds.Tables["Vendors"].Columns.Add("Name");
+            ds.Tables["Vendors"].Rows.Add(5);
+            ds.Tables["ItemLocations"].Columns.Add("GLAccountNumber");
+            using (FormScheduler window = Window("<MPTrackPointMassMaintenance Value=\"1\" />"))
+            {
+                Form screen;
+                Export(window, ds, out screen);
+                ds.AcceptChanges();
+                List<string> lost = new List<string>();
+                foreach (string[] tab in tabs)
+                {
+                    DataGridView grid = (DataGridView)screen.Controls.Find(tab[0], true).Single();
+                    Control control = grid.Parent;
+                    while (control.GetType().GetMethod("CommitCurrentChanges") == null)
+                        control = control.Parent;
+                    for (Control page = grid; page != null; page = page.Parent)
+                        if (page is TabPage)
+                            ((TabControl)page.Parent).SelectedTab = (TabPage)page;
+                    grid.CurrentCell = grid.Rows[0].Cells[grid.Columns.Cast<DataGridViewColumn>().First(c => c.DataPropertyName == tab[1]).Index];
+                    grid.BeginEdit(true);
+                    grid.EditingControl.Text = "Typed";
+                    grid.NotifyCurrentCellDirty(true);
+                    control.GetType().GetMethod("CommitCurrentChanges").Invoke(control, null);
+                    if (!"Typed".Equals(((DataRowView)grid.Rows[0].DataBoundItem).Row[tab[1]]))
+                        lost.Add(tab[0]);
+                }
+                Assert.Empty(lost);
+                screen.Dispose();
+            }
+        }
+
+        [Fact]
         public void AnItemMasterNeedsACodeThatNoOtherItemMasterHasWhileUnchangedOnesAreNotChecked()
         {
             DataSet ds = TrackPointData();
