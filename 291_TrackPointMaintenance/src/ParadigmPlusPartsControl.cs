@@ -118,6 +118,7 @@ namespace TrackPointMaintenance
         {
             // Fire the validation events so all the data can be verified.
             Validate();
+            dgvParadigmPlusParts.EndEdit();
 
             // End any bindings on the Item Master and Variant data grids.
             if ((dgvParadigmPlusParts != null) && (dgvParadigmPlusParts.DataSource != null))

@@ -81,6 +81,7 @@ namespace TrackPointMaintenance
             // Validate runs first so the cell being edited commits its value before the binding's
             // current edit is ended.
             this.Validate();
+            dgvStandardCosting.EndEdit();
             
             if (dgvStandardCosting != null && dgvStandardCosting.DataSource != null)
             {

@@ -90,6 +90,7 @@ namespace TrackPointMaintenance
             // Validate runs the pending cell validation before EndCurrentEdit pushes the row into
             // the DataTable.
             Validate();
+            dgvUnitsOfMeasure.EndEdit();
 
             if (dgvUnitsOfMeasure != null && dgvUnitsOfMeasure.DataSource != null)
             {

@@ -74,6 +74,7 @@ namespace TrackPointMaintenance
             // Validates the focused control first, then ends the edit on the grid's currency
             // manager so pending values reach the DataTable.
             Validate();
+            dgvVendorPartLocations.EndEdit();
             if (dgvVendorPartLocations != null && dgvVendorPartLocations.DataSource != null)
                 dgvVendorPartLocations.BindingContext[dgvVendorPartLocations.DataSource, dgvVendorPartLocations.DataMember].EndCurrentEdit();
         }

@@ -161,19 +161,36 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
-        public void SavingCommitsAValueStillBeingTypedInTheItemGroupsVendorsAndItemLocationsGrids()
+        public void SavingCommitsAValueStillBeingTypedInTheGridOfEveryOtherTab()
         {
             DataSet ds = PartsData();
-            string[][] tabs = { new[] { "dgvItemGroups", "Name" }, new[] { "dgvVendor", "Name" }, new[] { "dgvItemLocations", "GLAccountNumber" } };
+            string[][] tabs =
+            {
+                new[] { "dgvItemGroups", "Name" }, new[] { "dgvVendor", "Name" }, new[] { "dgvItemLocations", "GLAccountNumber" }, new[] { "dgvUnitsOfMeasure", "UnitName" },
+                new[] { "dgvStandardCosting", "StandardCost" }, new[] { "dgvVendorPartLocations", "VendorPartNumber" }, new[] { "dgvParadigmPlusParts", "PartDescription" },
+            };
             ds.Tables["ItemGroups"].Rows.Add(1);
             ds.Tables["Vendors"].Columns.Add("Name");
             ds.Tables["Vendors"].Rows.Add(5);
             ds.Tables["ItemLocations"].Columns.Add("GLAccountNumber");
+            ds.Tables["UnitsOfMeasure"].Rows.Add(1, "EA", false, false);
+            ds.Tables["ItemMasterStandardCosting"].Columns.Add("StandardCost", typeof(decimal));
+            ds.Tables["ItemMasterStandardCosting"].Rows.Add(1, 2m);
+            ds.Tables["VendorPartLocations"].Columns.Add("VendorPartNumber");
+            ds.Tables["VendorPartLocations"].Rows.Add(1, 10, 5, "V-1");
+            ds.Tables["ParadigmPlusParts_Parts"].Rows.Add("DOOR-1", "Part", "EA", "EA");
             using (FormScheduler window = Window("<MPTrackPointMassMaintenance Value=\"1\" />"))
             {
                 Form screen;
                 Export(window, ds, out screen);
+                ds.Tables["UnitsOfMeasure"].Rows[0]["Status"] = true;
                 ds.AcceptChanges();
+                // The tabs' filters as their toolbars set them (the units' Status column came with the screen's load).
+                ((UnitsOfMeasureControl)screen.Controls.Find("unitsOfMeasureControl1", true).Single()).SetUnitsOfMeasureFilters();
+                ((StandardCostingControl)screen.Controls.Find("standardCostingControl1", true).Single()).SetStandardCostingFilters();
+                ((VendorPartLocationsControl)screen.Controls.Find("vendorPartLocationsControl1", true).Single()).SetVendorPartLocationFilters();
+                // The parts tab is set up when the parts database is configured (not here).
+                ((ParadigmPlusPartsControl)screen.Controls.Find("paradigmPlusPartsControl1", true).Single()).Initialize(ds, new BindingSource(), null, false);
                 List<string> lost = new List<string>();
                 foreach (string[] tab in tabs)
                 {
@@ -186,10 +203,10 @@ namespace TrackPointMaintenance.Tests
                             ((TabControl)page.Parent).SelectedTab = (TabPage)page;
                     grid.CurrentCell = grid.Rows[0].Cells[grid.Columns.Cast<DataGridViewColumn>().First(c => c.DataPropertyName == tab[1]).Index];
                     grid.BeginEdit(true);
-                    grid.EditingControl.Text = "Typed";
+                    grid.EditingControl.Text = "7";
                     grid.NotifyCurrentCellDirty(true);
                     control.GetType().GetMethod("CommitCurrentChanges").Invoke(control, null);
-                    if (!"Typed".Equals(((DataRowView)grid.Rows[0].DataBoundItem).Row[tab[1]]))
+                    if (Convert.ToString(((DataRowView)grid.Rows[0].DataBoundItem).Row[tab[1]]) != "7")
                         lost.Add(tab[0]);
                 }
                 Assert.Empty(lost);
