@@ -391,6 +391,37 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void AnItemGroupRowCopiedPastesOverAnotherRowColumnForColumnPastItsHiddenColumns()
+        {
+            DataSet ds = PartsData();
+            ds.Tables["ItemGroups"].Columns.Add("AutomateInventoryCalculations", typeof(bool));
+            ds.Tables["ItemGroups"].Rows.Add(1, true);
+            ds.Tables["ItemGroups"].Rows.Add(2, false);
+            using (FormScheduler window = Window("<MPTrackPointMassMaintenance Value=\"1\" />"))
+            {
+                Form screen;
+                Export(window, ds, out screen);
+                ds.Tables["ItemGroups"].Rows[0]["Name"] = "Glass";
+                ds.Tables["ItemGroups"].Rows[1]["Name"] = "Frames";
+                ds.AcceptChanges();
+                Control groups = screen.Controls.Find("itemGroupsControl1", true).Single();
+                ((TabControl)groups.Parent.Parent).SelectedTab = (TabPage)groups.Parent;
+                DataGridView grid = (DataGridView)groups.Controls.Find("dgvItemGroups", true).Single();
+                ToolStripItemCollection buttons = ((ToolStrip)groups.Controls.Find("tsItemGroups", true).Single()).Items;
+                grid.ClearSelection();
+                grid.Rows[0].Selected = true;
+                buttons["tsbtnCopy"].PerformClick();
+                grid.ClearSelection();
+                grid.Rows[1].Selected = true;
+
+                Assert.Null(MessageBoxCloser.Run(buttons["tsbtnPaste"].PerformClick));
+
+                Assert.Equal(new object[] { 2, true, "Glass" }, ds.Tables["ItemGroups"].Rows[1].ItemArray);
+                screen.Dispose();
+            }
+        }
+
+        [Fact]
         public void APartTakesItsResellAndCutLengthUnitsFromItsItemMaster()
         {
             DataSet ds = TrackPointData();
