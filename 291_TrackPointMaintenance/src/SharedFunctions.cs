@@ -167,13 +167,9 @@ namespace TrackPointMaintenance
 
             // Mono's GetClipboardContent copies the hidden columns' cells too (Windows leaves them out), which
             // PasteToDataGrid puts into the shown columns: the text is the selected block's shown cells.
-            List<DataGridViewCell> cells = dgvToCopyFrom.SelectedCells.Cast<DataGridViewCell>().Where(c => c.OwningColumn.Visible).ToList();
-            if (oDataObject != null && cells.Count > 0)
+            string text = TormeVex.DataGridViewCopyPasteManager.ShownCellsText(dgvToCopyFrom);
+            if (oDataObject != null && text != null)
             {
-                int first = cells.Min(c => c.OwningColumn.DisplayIndex), last = cells.Max(c => c.OwningColumn.DisplayIndex), top = cells.Min(c => c.RowIndex);
-                List<DataGridViewColumn> columns = dgvToCopyFrom.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible && c.DisplayIndex >= first && c.DisplayIndex <= last).OrderBy(c => c.DisplayIndex).ToList();
-                string text = string.Join("\r\n", Enumerable.Range(top, cells.Max(c => c.RowIndex) - top + 1).Where(r => dgvToCopyFrom.Rows[r].Visible)
-                    .Select(r => string.Join("\t", columns.Select(c => dgvToCopyFrom[c.Index, r].Selected ? Convert.ToString(dgvToCopyFrom[c.Index, r].FormattedValue) : ""))));
                 oDataObject.SetData(DataFormats.Text, text);
                 oDataObject.SetData(DataFormats.UnicodeText, text);
             }

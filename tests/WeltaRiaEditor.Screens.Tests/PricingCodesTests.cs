@@ -74,6 +74,24 @@ namespace WeltaRiaEditor.Screens.Tests
             }
         }
 
+        [Fact]
+        public void ACopiedRowPastesOverAnotherRowShownColumnForShownColumn()
+        {
+            using (var form = ModelTable(new object[] { "PC1", "HIDDEN", "RED", "TALL", null, null, null, "12" }, new object[] { "PC2" }))
+            {
+                form.Show();
+                DataGridView grid = Grid(form);
+                grid.ClearSelection();
+                grid.Rows[0].Selected = true;
+                Click(form, "toolStripButtonCopy");
+                grid.CurrentCell = grid[grid.Columns["colPricecode"].Index, 1];
+
+                Click(form, "toolStripButtonPaste");
+
+                Assert.Equal(Shown(grid, 0), Shown(grid, 1));
+            }
+        }
+
         // The table rows' price codes, in order.
         private static string[] Codes(PricingCodes form)
         {
