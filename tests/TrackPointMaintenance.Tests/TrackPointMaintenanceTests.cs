@@ -164,6 +164,60 @@ namespace TrackPointMaintenance.Tests
         }
 
         [Fact]
+        public void SavingCommitsAValueStillBeingTypedInTheGridOfEveryOtherTab()
+        {
+            DataSet ds = PartsData();
+            string[][] tabs =
+            {
+                new[] { "dgvItemGroups", "Name" }, new[] { "dgvVendor", "Name" }, new[] { "dgvItemLocations", "GLAccountNumber" }, new[] { "dgvUnitsOfMeasure", "UnitName" },
+                new[] { "dgvStandardCosting", "StandardCost" }, new[] { "dgvVendorPartLocations", "VendorPartNumber" }, new[] { "dgvParadigmPlusParts", "PartDescription" },
+            };
+            ds.Tables["ItemGroups"].Rows.Add(1);
+            ds.Tables["Vendors"].Columns.Add("Name");
+            ds.Tables["Vendors"].Rows.Add(5);
+            ds.Tables["ItemLocations"].Columns.Add("GLAccountNumber");
+            ds.Tables["UnitsOfMeasure"].Rows.Add(1, "EA", false, false);
+            ds.Tables["ItemMasterStandardCosting"].Columns.Add("StandardCost", typeof(decimal));
+            ds.Tables["ItemMasterStandardCosting"].Rows.Add(1, 2m);
+            ds.Tables["VendorPartLocations"].Columns.Add("VendorPartNumber");
+            ds.Tables["VendorPartLocations"].Rows.Add(1, 10, 5, "V-1");
+            ds.Tables["ParadigmPlusParts_Parts"].Rows.Add("DOOR-1", "Part", "EA", "EA");
+            using (FormScheduler window = Window("<MPTrackPointMassMaintenance Value=\"1\" />"))
+            {
+                Form screen;
+                Export(window, ds, out screen);
+                ds.Tables["UnitsOfMeasure"].Rows[0]["Status"] = true;
+                ds.AcceptChanges();
+                // The tabs' filters as their toolbars set them (the units' Status column came with the screen's load).
+                ((UnitsOfMeasureControl)screen.Controls.Find("unitsOfMeasureControl1", true).Single()).SetUnitsOfMeasureFilters();
+                ((StandardCostingControl)screen.Controls.Find("standardCostingControl1", true).Single()).SetStandardCostingFilters();
+                ((VendorPartLocationsControl)screen.Controls.Find("vendorPartLocationsControl1", true).Single()).SetVendorPartLocationFilters();
+                // The parts tab is set up when the parts database is configured (not here).
+                ((ParadigmPlusPartsControl)screen.Controls.Find("paradigmPlusPartsControl1", true).Single()).Initialize(ds, new BindingSource(), null, false);
+                List<string> lost = new List<string>();
+                foreach (string[] tab in tabs)
+                {
+                    DataGridView grid = (DataGridView)screen.Controls.Find(tab[0], true).Single();
+                    Control control = grid.Parent;
+                    while (control.GetType().GetMethod("CommitCurrentChanges") == null)
+                        control = control.Parent;
+                    for (Control page = grid; page != null; page = page.Parent)
+                        if (page is TabPage)
+                            ((TabControl)page.Parent).SelectedTab = (TabPage)page;
+                    grid.CurrentCell = grid.Rows[0].Cells[grid.Columns.Cast<DataGridViewColumn>().First(c => c.DataPropertyName == tab[1]).Index];
+                    grid.BeginEdit(true);
+                    grid.EditingControl.Text = "7";
+                    grid.NotifyCurrentCellDirty(true);
+                    control.GetType().GetMethod("CommitCurrentChanges").Invoke(control, null);
+                    if (Convert.ToString(((DataRowView)grid.Rows[0].DataBoundItem).Row[tab[1]]) != "7")
+                        lost.Add(tab[0]);
+                }
+                Assert.Empty(lost);
+                screen.Dispose();
+            }
+        }
+
+        [Fact]
         public void AnItemMasterNeedsACodeThatNoOtherItemMasterHasWhileUnchangedOnesAreNotChecked()
         {
             DataSet ds = TrackPointData();
@@ -336,6 +390,37 @@ namespace TrackPointMaintenance.Tests
                 Assert.Null(MessageBoxCloser.Run(buttons.Cast<ToolStripItem>().Single(b => b.Text == "Paste").PerformClick));
 
                 Assert.Equal(new object[] { 1, "DOOR-1", "Door", 0, 0 }, ds.Tables["ItemMasters"].Rows[1].ItemArray);
+            }
+        }
+
+        [Fact]
+        public void AnItemGroupRowCopiedPastesOverAnotherRowColumnForColumnPastItsHiddenColumns()
+        {
+            DataSet ds = PartsData();
+            ds.Tables["ItemGroups"].Columns.Add("AutomateInventoryCalculations", typeof(bool));
+            ds.Tables["ItemGroups"].Rows.Add(1, true);
+            ds.Tables["ItemGroups"].Rows.Add(2, false);
+            using (FormScheduler window = Window("<MPTrackPointMassMaintenance Value=\"1\" />"))
+            {
+                Form screen;
+                Export(window, ds, out screen);
+                ds.Tables["ItemGroups"].Rows[0]["Name"] = "Glass";
+                ds.Tables["ItemGroups"].Rows[1]["Name"] = "Frames";
+                ds.AcceptChanges();
+                Control groups = screen.Controls.Find("itemGroupsControl1", true).Single();
+                ((TabControl)groups.Parent.Parent).SelectedTab = (TabPage)groups.Parent;
+                DataGridView grid = (DataGridView)groups.Controls.Find("dgvItemGroups", true).Single();
+                ToolStripItemCollection buttons = ((ToolStrip)groups.Controls.Find("tsItemGroups", true).Single()).Items;
+                grid.ClearSelection();
+                grid.Rows[0].Selected = true;
+                buttons["tsbtnCopy"].PerformClick();
+                grid.ClearSelection();
+                grid.Rows[1].Selected = true;
+
+                Assert.Null(MessageBoxCloser.Run(buttons["tsbtnPaste"].PerformClick));
+
+                Assert.Equal(new object[] { 2, true, "Glass" }, ds.Tables["ItemGroups"].Rows[1].ItemArray);
+                screen.Dispose();
             }
         }
 
