@@ -37,8 +37,9 @@ namespace WeltaRia.ClientApplication
             };
             BeforeLabelEdit += (sender, e) => e.CancelEdit = e.Node.Parent != null;
             AfterLabelEdit += ProjectControl_AfterLabelEdit;
-            // A right click leaves the selection where it was: the node clicked is selected, so the menu acts on its quote.
-            NodeMouseClick += (sender, e) => { if (e.Button == MouseButtons.Right) SelectedNode = e.Node; };
+            // A right click leaves the selection where it was: the node pressed is selected, so the menu acts on its quote
+            // (on the press: Mono opens the menu before the button's release, NodeMouseClick's message).
+            MouseDown += (sender, e) => { if (e.Button == MouseButtons.Right) SelectedNode = GetNodeAt(e.Location) ?? SelectedNode; };
             // A quote's node opens the quote in Form1's quote tabs.
             NodeMouseDoubleClick += (sender, e) => { if (e.Node.Tag is Guid) MainForm.Current_OpenQuote((Guid)e.Node.Tag, false, null, true, true, false, false, false, string.Empty, false); };
         }

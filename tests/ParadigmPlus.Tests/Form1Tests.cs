@@ -115,13 +115,16 @@ namespace ParadigmPlus.Tests
             clsQuotation oSecond = SaveQuote(QuoteStatus.Open);
             ProjectControl oTree = (ProjectControl)m_oForm.Controls["projectControl1"];
             oTree.AddRecentQuotes(new System.Collections.ArrayList { oFirst.QuotationID, oSecond.QuotationID });
-            oTree.SelectedNode = oTree.Nodes["Lake house"].Nodes[0];
+            oTree.SelectedNode = oTree.Nodes["Lake house"];
 
-            // A right click on the second quote's node (the mouse as the window hands it to the tree), then Delete Quote.
+            // A right click on the second quote's node (the mouse as the window hands it to the tree; Mono opens the menu
+            // between the press and the release), then Delete Quote.
             System.Drawing.Rectangle oBounds = oTree.Nodes["Lake house"].Nodes[1].Bounds;
             MouseEventArgs oClick = new MouseEventArgs(MouseButtons.Right, 1, oBounds.X + 2, oBounds.Y + oBounds.Height / 2, 0);
-            foreach (string sMethod in new[] { "OnMouseDown", "OnMouseUp" })
-                typeof(Control).GetMethod(sMethod, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(oTree, new object[] { oClick });
+            typeof(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(oTree, new object[] { oClick });
+            oTree.ContextMenuStrip.Show(oTree, oClick.Location);
+            typeof(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(oTree, new object[] { oClick });
+            Assert.True(oTree.ContextMenuStrip.Items[1].Enabled);
             Answer(oTree.ContextMenuStrip.Items[1].PerformClick, DialogResult.Yes);
             Assert.Equal(QuoteStatus.eDeleted, m_oAppObject.LocalDataAccess.GetQuoteLimitedInfo(oSecond.QuotationID, false).Status);
             Assert.Equal(QuoteStatus.Open, m_oAppObject.LocalDataAccess.GetQuoteLimitedInfo(oFirst.QuotationID, false).Status);
