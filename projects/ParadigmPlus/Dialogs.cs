@@ -17,6 +17,9 @@ namespace WeltaRia.ClientApplication
         {
             ClientSize = new Size(700, 500);
             Controls.Add(new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, WordWrap = false, Dock = DockStyle.Fill, Text = Message });
+            // Its own way out (Close, Escape): without a window manager, as under Xvfb, a form has no close box.
+            CancelButton = new Button { Text = "Close", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
+            Controls.Add((Button)CancelButton);
         }
     }
 
@@ -114,7 +117,7 @@ namespace WeltaRia.ClientApplication
             this.AppObject = AppObject;
             this.Icon = Icon;
             Text = "Set Local Database Password";
-            ClientSize = new Size(320, 110);
+            ClientSize = new Size(320, 135);
             Button oOK = new Button { Text = "OK", Dock = DockStyle.Bottom };
             oOK.Click += OK_Click;
             Controls.Add(m_oConfirm);
@@ -123,6 +126,8 @@ namespace WeltaRia.ClientApplication
             Controls.Add(new Label { Text = "New password", Dock = DockStyle.Top });
             Controls.Add(oOK);
             AcceptButton = oOK;
+            CancelButton = new Button { Text = "Cancel", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
+            Controls.Add((Button)CancelButton);
         }
 
         private void OK_Click(object sender, EventArgs e)
@@ -147,7 +152,7 @@ namespace WeltaRia.ClientApplication
         {
             this.Icon = Icon;
             Text = "New Quote";
-            ClientSize = new Size(320, 110);
+            ClientSize = new Size(320, 135);
             m_oProjectName.Text = ProjectName;
             m_oQuoteName.Text = QuoteName;
             Button oOK = new Button { Text = "OK", Dock = DockStyle.Bottom, DialogResult = DialogResult.OK };
@@ -157,6 +162,8 @@ namespace WeltaRia.ClientApplication
             Controls.Add(new Label { Text = "Project name", Dock = DockStyle.Top });
             Controls.Add(oOK);
             AcceptButton = oOK;
+            CancelButton = new Button { Text = "Cancel", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
+            Controls.Add((Button)CancelButton);
         }
 
         public string ProjectName { get { return m_oProjectName.Text; } }

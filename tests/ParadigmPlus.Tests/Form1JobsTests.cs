@@ -131,8 +131,9 @@ namespace ParadigmPlus.Tests
                 TextBox[] oBoxes = oDialog.Controls.OfType<TextBox>().ToArray();
                 oBoxes[0].Text = "one";
                 oBoxes[1].Text = "two";
-                Assert.Equal("The passwords do not match.", Answer(oDialog.Controls.OfType<Button>().Single().PerformClick, DialogResult.OK));
+                Assert.Equal("The passwords do not match.", Answer(oDialog.Controls.OfType<Button>().Single(b => b.Text == "OK").PerformClick, DialogResult.OK));
                 Assert.Equal(DialogResult.None, oDialog.DialogResult);
+                oDialog.CancelButton.PerformClick();
             });
         }
     }

@@ -270,7 +270,11 @@ namespace ParadigmPlus.Tests
             oLine.Selected = true;
             Assert.True(oCAD.Enabled);
             // Now open, so its XML shows.
-            InDialog<FormViewMessage>(() => m_oForm.OnViewQuoteXML(oQuote.QuotationID), oDialog => Assert.Contains("Picture window", oDialog.Controls[0].Text));
+            InDialog<FormViewMessage>(() => m_oForm.OnViewQuoteXML(oQuote.QuotationID), oDialog =>
+            {
+                Assert.Contains("Picture window", oDialog.Controls[0].Text);
+                oDialog.CancelButton.PerformClick();
+            });
 
             // The programming points' BeforeQuoteOpen refuses a quote.
             clsQuotation oRefused = new clsQuotation { QuotationID = Guid.NewGuid(), ProjectName = "Lake house", QuotationName = "Refused", Status = QuoteStatus.Open };
@@ -528,7 +532,7 @@ namespace ParadigmPlus.Tests
             Assert.False(m_oForm.OnCreateAlternateWithOptions(oRefused.QuotationID, new CreateAlternateOptions()));
             // The new quote's form and the alternate's dialog cancelled.
             Guid gCopy = Guid.NewGuid();
-            InDialog<FormNewQuote>(() => gCopy = m_oForm.OnCopyQuote(oQuote.QuotationID), oDialog => { });
+            InDialog<FormNewQuote>(() => gCopy = m_oForm.OnCopyQuote(oQuote.QuotationID), oDialog => oDialog.CancelButton.PerformClick());
             Assert.Equal(Guid.Empty, gCopy);
             bool bMade = true;
             InDialog<FormAlternateQuote>(() => bMade = m_oForm.OnCreateAlternateWithOptions(oQuote.QuotationID, null), oDialog => { });
