@@ -16,7 +16,8 @@ namespace WeltaRia.ClientApplication
         public FormViewMessage(string Message)
         {
             ClientSize = new Size(700, 500);
-            Controls.Add(new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, WordWrap = false, Dock = DockStyle.Fill, Text = Message });
+            // Wrapped: under Mono a text box lays out an unwrapped line of a quote's XML (one line, thousands of characters) for half a minute or more.
+            Controls.Add(new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Vertical, Dock = DockStyle.Fill, Text = Message });
             // Its own way out (Close, Escape): without a window manager, as under Xvfb, a form has no close box.
             CancelButton = new Button { Text = "Close", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
             Controls.Add((Button)CancelButton);
