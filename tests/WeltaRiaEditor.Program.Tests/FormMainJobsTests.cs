@@ -89,6 +89,17 @@ namespace WeltaRiaEditor.Program.Tests
         }
 
         [Fact]
+        public void ScreensOverTheLoadsAppObjectMakeItWhereTheLoadCouldNot()
+        {
+            // The load could not make the editor's app object (no catalog): these items make it as the others do, and say the catalog's error.
+            FormMain form = Open(new EditorMemory.MemoryDataAccess());
+            EditorField.SetValue(form, null);
+            foreach (string item in new[] { "mnuTemplatesEntryDoorSetupQuestions", "menuItemTransformationWindowSets" })
+                Assert.Equal("The ConnectionString property has not been initialized.", Click(form, item, f => DialogResult.OK).Single());
+            Close(form);
+        }
+
+        [Fact]
         public void DeleteWindowSetDeletesTheSelectedSetOnceTheUserAgreesAndListsTheSetsAgain()
         {
             var dataAccess = new EditorMemory.MemoryDataAccess();
