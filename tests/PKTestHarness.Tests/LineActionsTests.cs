@@ -216,7 +216,12 @@ namespace PKTestHarness.Tests
         [Fact]
         public void AboutShowsTheProgramsName()
         {
-            Assert.Equal(new[] { "PK Test Harness" }, Click("miAbout"));
+            // Closed through its own button: under Xvfb, with no window manager, a window has no close box.
+            Assert.Equal(new[] { "PK Test Harness" }, MessageBoxCloser.Answer(() => ((ToolStripItem)typeof(FormNewTestHarness).GetField("miAbout", Private).GetValue(m_oForm)).PerformClick(), f =>
+            {
+                ((Button)f.CancelButton).PerformClick();
+                return DialogResult.Cancel;
+            }));
         }
 
         [Fact]

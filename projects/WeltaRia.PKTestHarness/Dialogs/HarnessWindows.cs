@@ -26,6 +26,7 @@ namespace WeltaRia.PKTestHarness
             StartPosition = FormStartPosition.CenterParent;
             string hash = type == HashCodeTypes.Drawing ? line.UnitDrawingHashCode : line.UnitConfigurationHashCode;
             Controls.Add(new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, Dock = DockStyle.Fill, Text = hash ?? string.Empty });
+            HarnessWindows.AddClose(this);
         }
     }
 
@@ -127,9 +128,15 @@ namespace WeltaRia.PKTestHarness
             list.Columns.Add("Value", 240);
             for (int i = 0; i + 1 < nameValues.Length; i += 2)
                 list.Items.Add(new ListViewItem(new[] { nameValues[i], nameValues[i + 1] }));
+            form.Controls.Add(list);
+            AddClose(form);
+        }
+
+        /// <summary>A Close button at the window's foot, also on Escape: without a window manager (Xvfb) a window has no close box.</summary>
+        internal static void AddClose(Form form)
+        {
             Button close = new Button { Text = "Close", DialogResult = DialogResult.Cancel, Dock = DockStyle.Bottom };
             form.CancelButton = close;
-            form.Controls.Add(list);
             form.Controls.Add(close);
         }
     }

@@ -17,6 +17,7 @@ namespace WeltaRia.PKTestHarness
             ClientSize = new Size(640, 420);
             StartPosition = FormStartPosition.CenterParent;
             Controls.Add(new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, WordWrap = false, Dock = DockStyle.Fill, Text = log });
+            HarnessWindows.AddClose(this);
         }
     }
 
@@ -49,6 +50,7 @@ namespace WeltaRia.PKTestHarness
                 list.Items.Add(item);
             }
             Controls.Add(list);
+            HarnessWindows.AddClose(this);
         }
     }
 
@@ -66,6 +68,7 @@ namespace WeltaRia.PKTestHarness
             MinimizeBox = MaximizeBox = false;
             Controls.Add(m_oText);
             Controls.Add(m_oLogo);
+            HarnessWindows.AddClose(this);
         }
 
         /// <summary>Shows the application's name and version, the catalog's server and database, and the logo file when it exists.</summary>

@@ -18,6 +18,7 @@ namespace WeltaRia.PKTestHarness
             listView.Columns.Add("Type", 180);
             listView.Columns.Add("Value", 200);
             Controls.Add(listView);
+            HarnessWindows.AddClose(this);
         }
 
         public void LoadData(IEnumerable<KeyValuePair<string, object>> entries)
