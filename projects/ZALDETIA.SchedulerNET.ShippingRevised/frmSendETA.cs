@@ -22,6 +22,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             StartPosition = FormStartPosition.CenterParent;
             dgvRecipients.DataSource = ClientShipping;
             Controls.Add(dgvRecipients);
+            // Its own way out (Close, Escape): without a window manager, as under Xvfb, a form has no close box.
+            CancelButton = new Button { Text = "Close", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
+            Controls.Add((Button)CancelButton);
         }
     }
 }

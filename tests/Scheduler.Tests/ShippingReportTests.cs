@@ -82,6 +82,9 @@ namespace ZALDETIA.SchedulerNET.Tests
                 {
                     data = File.ReadAllText(((SchedulerActiveReport)m_oData.ScheduleReports[0]).DataSourceFileName);
                     File.Delete(((SchedulerActiveReport)m_oData.ScheduleReports[0]).DataSourceFileName);
+                    // Closed through its own button: under Xvfb, with no window manager, a window has no close box.
+                    ((Button)dialog.CancelButton).PerformClick();
+                    return DialogResult.Cancel;
                 }
                 return DialogResult.OK;
             });

@@ -21,6 +21,9 @@ namespace ZALDETIA.InventoryManager
             foreach (ItemContainer item in DataAccess.GetAllItemsForContainer(ContainerID))
                 lvItems.Items.Add(new ListViewItem(new[] { item.Code, item.ItemType.ToString(), item.QtyOnHand.ToString(), item.LocationName }));
             Controls.Add(lvItems);
+            // Its own way out (Close, Escape): without a window manager, as under Xvfb, a form has no close box.
+            CancelButton = new Button { Text = "Close", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
+            Controls.Add((Button)CancelButton);
         }
     }
 }

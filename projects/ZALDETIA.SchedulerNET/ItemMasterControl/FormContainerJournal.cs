@@ -20,6 +20,9 @@ namespace ZALDETIA.ItemMasterControl
                 lvJournal.Items.Add(new ListViewItem(new[] { transaction.DateCreated.ToString(), transaction.Title, transaction.Message,
                     transaction.PrevOnHandQuantity.ToString(), transaction.OnHandQuantity.ToString() }));
             Controls.Add(lvJournal);
+            // Its own way out (Close, Escape): without a window manager, as under Xvfb, a form has no close box.
+            CancelButton = new Button { Text = "Close", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
+            Controls.Add((Button)CancelButton);
         }
     }
 }

@@ -15,6 +15,9 @@ namespace ZALDETIA.ItemMasterControl
             Text = "Cost History";
             ClientSize = new Size(560, 320);
             Controls.Add(dgvHistory);
+            // Its own way out (Close, Escape): without a window manager, as under Xvfb, a form has no close box.
+            CancelButton = new Button { Text = "Close", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
+            Controls.Add((Button)CancelButton);
         }
 
         public void Initialize(InventoryItem Item, BaseDataAccess DataAccess)

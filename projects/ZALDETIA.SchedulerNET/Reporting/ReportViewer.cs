@@ -27,6 +27,9 @@ namespace ZALDETIA.SchedulerNET
             Button print = new Button { Text = "Print", Dock = DockStyle.Top };
             print.Click += (s, e) => Print();
             Controls.Add(print);
+            // Its own way out (Close, Escape): without a window manager, as under Xvfb, a form has no close box.
+            CancelButton = new Button { Text = "Close", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
+            Controls.Add((Button)CancelButton);
         }
 
         /// <summary>Whether the report was printed from the viewer.</summary>
