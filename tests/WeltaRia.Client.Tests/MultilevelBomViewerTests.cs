@@ -22,6 +22,12 @@ namespace WeltaRia.Client.Tests
             {
                 TreeNode shown = ((TreeView)viewer.Controls[0]).Nodes[0].Nodes[1].Nodes[0];
                 Assert.StartsWith("RMA", Assert.Single(shown.Nodes.Cast<TreeNode>()).Text);
+                // Closed through its own button: under Xvfb, with no window manager, a window has no close box.
+                MessageBoxCloser.Answer(() => viewer.ShowDialog(), f =>
+                {
+                    ((Button)f.CancelButton).PerformClick();
+                    return DialogResult.Cancel;
+                });
             }
         }
 

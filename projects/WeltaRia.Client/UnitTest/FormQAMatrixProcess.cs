@@ -27,6 +27,9 @@ namespace ZALDETIA.GeneralUI.FormQAMatrix
             ClientSize = new Size(360, 100);
             StartPosition = FormStartPosition.CenterParent;
             Controls.Add(m_oStatus);
+            // Its own way out (Close, Escape): without a window manager, as under Xvfb, a form has no close box.
+            CancelButton = new Button { Text = "Close", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
+            Controls.Add((Button)CancelButton);
             Shown += (sender, e) => Run();
         }
 

@@ -30,6 +30,9 @@ namespace WeltaRia
 
             tree.ExpandAll();
             Controls.Add(tree);
+            // Its own way out (Close, Escape): without a window manager, as under Xvfb, a form has no close box.
+            CancelButton = new Button { Text = "Close", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
+            Controls.Add((Button)CancelButton);
         }
 
         private static void AddAssemblies(TreeNode parent, ZALDETIAArrayList assemblies)
