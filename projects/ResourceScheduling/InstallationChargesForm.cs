@@ -28,6 +28,9 @@ namespace ResourceScheduling
             this.MinimizeBox = false;
             this.StartPosition = FormStartPosition.CenterParent;
             this.Controls.Add(this.dgvCharges);
+            // Its own way out (Close, Escape): without a window manager, as under Xvfb, a form has no close box.
+            this.CancelButton = new Button { Text = "Close", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
+            this.Controls.Add((Button)this.CancelButton);
         }
 
         public void Initialize(DataTable charges, Color alternateRowColor)

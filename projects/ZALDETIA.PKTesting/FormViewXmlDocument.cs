@@ -13,6 +13,9 @@ namespace ZALDETIA.PKTesting
             browser.Name = "browser";
             browser.Dock = DockStyle.Fill;
             this.Controls.Add(browser);
+            // Its own way out (Close, Escape): without a window manager, as under Xvfb, a form has no close box.
+            this.CancelButton = new Button { Text = "Close", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
+            this.Controls.Add((Button)this.CancelButton);
             this.Icon = icon;
             this.Text = htmlFile;
             this.Size = new Size(900, 700);

@@ -205,6 +205,8 @@ namespace ResourceScheduling.Tests
             MessageBoxCloser.Answer(() => Get<ToolStripButton>("tsbtnInstallationCharges").PerformClick(), f =>
             {
                 shown = ((DataGridView)f.Controls["dgvCharges"]).Rows.Cast<DataGridViewRow>().Select(r => (decimal)r.Cells["Charge"].Value).ToList();
+                // Closed through its own button: under Xvfb, with no window manager, a window has no close box.
+                ((Button)f.CancelButton).PerformClick();
                 return DialogResult.Cancel;
             });
 

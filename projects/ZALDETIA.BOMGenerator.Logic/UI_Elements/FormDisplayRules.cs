@@ -25,6 +25,9 @@ namespace ZALDETIA.BOMGenerator.Logic.UI_Elements
                 list.Items.Add(new ListViewItem(new[] { rule.ID.ToString(), rule.Type.ToString(), rule.Action, rule.PrimaryTarget }));
             }
             Controls.Add(list);
+            // Its own way out (Close, Escape): without a window manager, as under Xvfb, a form has no close box.
+            CancelButton = new Button { Text = "Close", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
+            Controls.Add((Button)CancelButton);
         }
     }
 }

@@ -115,6 +115,9 @@ namespace ZALDETIA.QuoteManagement
         {
             Text = "Error";
             Controls.Add(new TextBox { Multiline = true, ReadOnly = true, Dock = DockStyle.Fill, Text = message, ScrollBars = ScrollBars.Vertical });
+            // Its own way out (Close, Escape): without a window manager, as under Xvfb, a form has no close box.
+            CancelButton = new Button { Text = "Close", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
+            Controls.Add((Button)CancelButton);
         }
     }
 
@@ -125,6 +128,9 @@ namespace ZALDETIA.QuoteManagement
         {
             Text = "Performance";
             Controls.Add(new TextBox { Multiline = true, ReadOnly = true, Dock = DockStyle.Fill, Text = performanceData, ScrollBars = ScrollBars.Both });
+            // Its own way out (Close, Escape): without a window manager, as under Xvfb, a form has no close box.
+            CancelButton = new Button { Text = "Close", Dock = DockStyle.Bottom, DialogResult = DialogResult.Cancel };
+            Controls.Add((Button)CancelButton);
         }
     }
 }
