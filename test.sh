@@ -9,8 +9,7 @@ dlls=$(ls tests/*/bin/Debug/*.Tests.dll 2>/dev/null)
 rm -rf TestResults; mkdir -p TestResults
 # One runner process per test assembly. Mono now and then hangs while it unloads a test
 # assembly's app domain (its timer thread is aborted mid-sort) after every test has run; such a
-# run is stopped after five minutes (ParadigmPlus's quote XML view alone spends over a minute
-# in Mono's text box, whose long lines lay out in quadratic time) and run once more. Xvfb runs
+# run is stopped after five minutes and run once more. Xvfb runs
 # with -noreset: without it the server resets when its last client disconnects, and
 # libgdiplus's brief DPI query before the first WinForms window can leave that window's
 # connection to land in the reset.
