@@ -48,6 +48,8 @@ namespace PKTestHarness.Tests
                 + "</AuthenticateUserSimpleResult><userID>" + Guid.NewGuid() + "</userID><sessionID>s1</sessionID></AuthenticateUserSimpleResponse>", out m_oService);
             File.WriteAllText(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName),
                 "<Configuration RemoteServer1=\"http://127.0.0.1:" + port + "\" SecureService=\"/SecureServices.asmx\" />");
+            // Beside the runner, shared by every run: one stopped mid-test (test.sh runs a stopped assembly again) left its own.
+            File.Delete(Path.Combine(m_sApp, "Braberen.sdf"));
             using (var connection = new SQLiteConnection("Data Source=" + Path.Combine(m_sApp, "Braberen.sdf")))
             {
                 connection.Open();

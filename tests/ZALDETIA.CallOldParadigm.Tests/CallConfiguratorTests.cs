@@ -431,6 +431,8 @@ namespace ZALDETIA.CallOldParadigm.Tests
             // The version's brand database (the main brand's) with one window set of one window.
             string pkFolder = Path.Combine(pkRoot, "pk101");
             Guid colors = Guid.NewGuid(), color = Guid.NewGuid();
+            // Beside the runner, shared by every run: one stopped mid-test (test.sh runs a stopped assembly again) left its own.
+            if (Directory.Exists(pkRoot)) Directory.Delete(pkRoot, true);
             Directory.CreateDirectory(pkFolder);
             ExecuteWith(new System.Data.SQLite.SQLiteConnection("Data Source=" + Path.Combine(pkFolder, "ParadigmPlus.db3")), new object[] { "@Colors", colors.ToString(), "@Color", color.ToString(),
                 "@White", Guid.NewGuid().ToString(), "@Black", Guid.NewGuid().ToString() },
