@@ -198,7 +198,14 @@ namespace ZALDETIA.Autoloader
         {
             if (threadedUI == null || method == null || threadedUI.Canceled || (threadedUI.UICreated && !threadedUI.IsHandleCreated))
                 return null;
-            return threadedUI.InvokeRequired ? threadedUI.Invoke(method, args) : method.DynamicInvoke(args);
+            if (!threadedUI.InvokeRequired)
+                return method.DynamicInvoke(args);
+            // Invoke would wait for good on a window its box closed after the check above (its thread's loop has ended): the wait ends with it.
+            IAsyncResult result = threadedUI.BeginInvoke(method, args);
+            while (!result.AsyncWaitHandle.WaitOne(100))
+                if (!threadedUI.IsHandleCreated)
+                    return null;
+            return threadedUI.EndInvoke(result);
         }
 
         /// <summary>Sets the bar up for a download's chunks (or files): its counts, percent and time left begin again, from the last rate.</summary>
