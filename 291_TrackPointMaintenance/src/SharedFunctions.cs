@@ -167,12 +167,7 @@ namespace TrackPointMaintenance
 
             // Mono's GetClipboardContent copies the hidden columns' cells too (Windows leaves them out), which
             // PasteToDataGrid puts into the shown columns: the text is the selected block's shown cells.
-            string text = TormeVex.DataGridViewCopyPasteManager.ShownCellsText(dgvToCopyFrom);
-            if (oDataObject != null && text != null)
-            {
-                oDataObject.SetData(DataFormats.Text, text);
-                oDataObject.SetData(DataFormats.UnicodeText, text);
-            }
+            TormeVex.DataGridViewCopyPasteManager.SetShownCellsText(dgvToCopyFrom, oDataObject);
 
             if (oDataObject != null)
                 Clipboard.SetDataObject(oDataObject);

@@ -25,30 +25,28 @@ namespace TormeVex
         {
             grid.ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableWithoutHeaderText;
             DataObject data = grid.GetClipboardContent();
-            string text = ShownCellsText(grid);
-            if (data != null && text != null)
-            {
-                data.SetData(DataFormats.Text, text);
-                data.SetData(DataFormats.UnicodeText, text);
-            }
+            SetShownCellsText(grid, data);
             if (data != null)
                 Clipboard.SetDataObject(data);
         }
 
         /// <summary>
-        /// The text of the selected block's shown cells, a line a row and a tab a column (unselected cells
-        /// empty), as Windows' GetClipboardContent gives it; Mono's copies the hidden columns' cells too, which a
-        /// paste that maps the text onto the shown columns puts into the wrong ones. Null with no shown cell selected.
+        /// Sets the grid's clipboard content's text (where there is content) to the selected block's shown cells, a line
+        /// a row and a tab a column (unselected cells empty), as Windows' GetClipboardContent gives it; Mono's copies the
+        /// hidden columns' cells too, which a paste that maps the text onto the shown columns puts into the wrong ones.
+        /// Left as it is with no shown cell selected.
         /// </summary>
-        public static string ShownCellsText(DataGridView grid)
+        public static void SetShownCellsText(DataGridView grid, DataObject data)
         {
             var cells = grid.SelectedCells.Cast<DataGridViewCell>().Where(c => c.OwningColumn.Visible).ToList();
-            if (cells.Count == 0)
-                return null;
+            if (data == null || cells.Count == 0)
+                return;
             int first = cells.Min(c => c.OwningColumn.DisplayIndex), last = cells.Max(c => c.OwningColumn.DisplayIndex), top = cells.Min(c => c.RowIndex);
             var columns = grid.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible && c.DisplayIndex >= first && c.DisplayIndex <= last).OrderBy(c => c.DisplayIndex).ToList();
-            return string.Join("\r\n", Enumerable.Range(top, cells.Max(c => c.RowIndex) - top + 1).Where(r => grid.Rows[r].Visible)
+            string text = string.Join("\r\n", Enumerable.Range(top, cells.Max(c => c.RowIndex) - top + 1).Where(r => grid.Rows[r].Visible)
                 .Select(r => string.Join("\t", columns.Select(c => grid[c.Index, r].Selected ? Convert.ToString(grid[c.Index, r].FormattedValue) : ""))));
+            data.SetData(DataFormats.Text, text);
+            data.SetData(DataFormats.UnicodeText, text);
         }
 
         /// <summary>

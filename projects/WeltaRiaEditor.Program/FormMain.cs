@@ -494,7 +494,7 @@ namespace WeltaRiaEditor
         private void menuItemTokenNodes_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         // This screen and Entry Door > Setup > Questions read the app object the load made (EditorAppObject.Instance()); where the load could
         // not make it (no catalog then), they make it first, as the other items do: they said "EditorAppObject needs to be initialized" for good.
-        private void menuItemTransformationWindowSets_Click(object sender, EventArgs e) { ShowScreen(() => { EditorAppObject madeFirst = AppObject; return new TransWindowsetMapping(); }); }
+        private void menuItemTransformationWindowSets_Click(object sender, EventArgs e) { ShowScreen(() => { _ = AppObject; return new TransWindowsetMapping(); }); }
         private void menuItemWindowGroup_Click(object sender, EventArgs e) { ShowScreen(() => new frmWindowGroup(AppObject)); }
         private void menuItemWrappings_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void menuQuestionExtraFields_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
@@ -657,7 +657,7 @@ namespace WeltaRiaEditor
             });
         }
         private void mnuTemplatesEntryDoorSetupCallSizeGroups_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
-        private void mnuTemplatesEntryDoorSetupQuestions_Click(object sender, EventArgs e) { ShowScreen(() => { EditorAppObject madeFirst = AppObject; return new FormEntryDoorQuestionAssignment(); }); }
+        private void mnuTemplatesEntryDoorSetupQuestions_Click(object sender, EventArgs e) { ShowScreen(() => { _ = AppObject; return new FormEntryDoorQuestionAssignment(); }); }
         private void mnuTemplatesEntryDoorSlabDefinitions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void MnuTemplatesExtensibleMullQuestions_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuTemplatesGrilles_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
