@@ -37,7 +37,7 @@ namespace PKTestHarness.Tests
             if (Directory.Exists(m_sFixture)) Directory.Delete(m_sFixture, true);
             if (Directory.Exists(m_sPKRoot)) Directory.Delete(m_sPKRoot, true);
             m_oService?.Stop();
-            PKToolsStartHandler.Remove();
+            ThreadExceptionHandlers.Remove(typeof(WeltaRiaEditor.PKToolsStartupHelper));
         }
 
         /// <summary>This test's folder as a client folder over the fixture's brand, its secure service signing the user in.</summary>

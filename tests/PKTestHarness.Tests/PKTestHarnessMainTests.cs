@@ -28,7 +28,7 @@ namespace PKTestHarness.Tests
             File.Delete(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName));
             File.Delete(Path.Combine(m_sApp, "Braberen.sdf"));
             m_oService?.Stop();
-            PKToolsStartHandler.Remove();
+            ThreadExceptionHandlers.Remove(typeof(WeltaRiaEditor.PKToolsStartupHelper));
         }
 
         [Fact]

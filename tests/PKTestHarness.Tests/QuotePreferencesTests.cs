@@ -19,7 +19,7 @@ namespace PKTestHarness.Tests
         public void Dispose()
         {
             m_oClientFolder.Dispose();
-            PKToolsStartHandler.Remove();
+            ThreadExceptionHandlers.Remove(typeof(WeltaRiaEditor.PKToolsStartupHelper));
         }
 
         [Fact]

@@ -58,10 +58,7 @@ namespace ParadigmPlus.Tests
 
         public void Dispose()
         {
-            // The start's Application.ThreadException handler stays on the test process (a static event), where a later test's
-            // exception in a message loop would wait on its dialog: taken off again.
-            Application.ThreadException -= (System.Threading.ThreadExceptionEventHandler)Delegate.CreateDelegate(typeof(System.Threading.ThreadExceptionEventHandler),
-                typeof(Program).GetMethod("ShowThreadException", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static));
+            ThreadExceptionHandlers.Remove(typeof(Program));
             m_oServer.Close();
             File.Delete(Path.Combine(ProgramFolder, "BraberenIP.config"));
             Directory.Delete(m_sData, true);

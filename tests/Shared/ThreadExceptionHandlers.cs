@@ -4,15 +4,16 @@ using System.Threading;
 using System.Windows.Forms;
 
 /// <summary>
-/// For the tests that run a PK tool's start (PKToolsStartupHelper.BeforeMainForm): the
-/// Application.ThreadException handler the start sets stays on the test process, where a later
-/// test's own exception would wait on its dialog; each such test takes it off again.
+/// For the tests that run a program's start or main window (the PK tools' PKToolsStartupHelper.BeforeMainForm,
+/// ParadigmPlus's Program, the Scheduler's FormScheduler): the Application.ThreadException handler it sets stays on
+/// the test process, where a later test's own exception would wait on its dialog; each such test takes it off again.
 /// </summary>
-static class PKToolsStartHandler
+static class ThreadExceptionHandlers
 {
-    public static void Remove()
+    /// <summary>Takes off the handler that owner's private static ShowThreadException is.</summary>
+    public static void Remove(Type owner)
     {
-        MethodInfo show = typeof(WeltaRiaEditor.PKToolsStartupHelper).GetMethod("ShowThreadException", BindingFlags.NonPublic | BindingFlags.Static);
+        MethodInfo show = owner.GetMethod("ShowThreadException", BindingFlags.NonPublic | BindingFlags.Static);
         Application.ThreadException -= (ThreadExceptionEventHandler)Delegate.CreateDelegate(typeof(ThreadExceptionEventHandler), show);
     }
 }

@@ -28,9 +28,7 @@ namespace TrackPointMaintenance.Tests
         public void Dispose()
         {
             Directory.Delete(m_sFolder, true);
-            // The scheduler window's exception dialog handler stays on the process (a static event): taken off, so a later test's own exception waits on no dialog.
-            Application.ThreadException -= (System.Threading.ThreadExceptionEventHandler)Delegate.CreateDelegate(typeof(System.Threading.ThreadExceptionEventHandler),
-                typeof(FormScheduler).GetMethod("ShowThreadException", BindingFlags.NonPublic | BindingFlags.Static));
+            ThreadExceptionHandlers.Remove(typeof(FormScheduler));
         }
 
         private SchedulerConfiguration Config()

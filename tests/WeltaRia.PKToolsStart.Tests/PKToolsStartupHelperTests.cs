@@ -29,7 +29,7 @@ namespace WeltaRia.PKToolsStart.Tests
             File.Delete(Path.Combine(m_sApp, "Braberen.sdf"));
             File.Delete(Path.Combine(m_sApp, "pktools.config.enc"));
             m_oService?.Stop();
-            PKToolsStartHandler.Remove();
+            ThreadExceptionHandlers.Remove(typeof(WeltaRiaEditor.PKToolsStartupHelper));
         }
 
         /// <summary>Runs the start in a client folder against a secure service that answers with the given result.</summary>

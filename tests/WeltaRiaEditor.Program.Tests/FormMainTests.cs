@@ -32,7 +32,7 @@ namespace WeltaRiaEditor.Program.Tests
             File.Delete(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName));
             File.Delete(Path.Combine(m_sApp, "Braberen.sdf"));
             m_oService?.Stop();
-            PKToolsStartHandler.Remove();
+            ThreadExceptionHandlers.Remove(typeof(WeltaRiaEditor.PKToolsStartupHelper));
         }
 
         /// <summary>FormMain over the editor's configuration and a signed-in user, shown; what its load said comes back.</summary>

@@ -26,7 +26,7 @@ namespace ZALDETIA.Controls.LineItemControl.Tests
             File.Delete(Path.Combine(m_sApp, clsApplicationConfiguration.IPConfigFileName));
             File.Delete(Path.Combine(m_sApp, "Braberen.sdf"));
             m_oService?.Stop();
-            PKToolsStartHandler.Remove();
+            ThreadExceptionHandlers.Remove(typeof(WeltaRiaEditor.PKToolsStartupHelper));
         }
 
         /// <summary>The harness's window in a client folder: its local database, and a secure service that signs the user in.</summary>
