@@ -35,6 +35,8 @@ for x in glob.glob("TestResults/*.xml"):
     for a in ET.parse(x).getroot().iter("assembly"):
         p += int(a.get("passed", 0))
         f += int(a.get("failed", 0)) + int(a.get("errors", 0))
+        for t in a.iter("test"):
+            if t.get("result") == "Fail": print("failed:", t.get("name"))
 print(f"{p} passed, {f} failed")
 PY
 exit $rc
