@@ -51,15 +51,18 @@ namespace ZALDETIA.Reporting.Tests
             // The data comes through a pipe whose writer is 1.5 s late: a 300 (ms) timeout ends the run.
             string sPipe = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
             System.Diagnostics.Process.Start("mkfifo", sPipe).WaitForExit();
-            Thread writer = new Thread(() => { Thread.Sleep(1500); File.WriteAllText(sPipe, Fixture.Data); }) { IsBackground = true };
-            writer.Start();
+            // The writer is another process: Mono checks file sharing within a process once both ends' opens
+            // of the pipe return, so an in-process writer now and then lost that check to the reader.
+            System.Diagnostics.Process writer = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("sh", "-c 'sleep 1.5; cat > \"$0\"' " + sPipe) { UseShellExecute = false, RedirectStandardInput = true });
+            writer.StandardInput.Write(Fixture.Data);
+            writer.StandardInput.Close();
             using (Invoice invoice = new Invoice())
             {
                 invoice.Initialize(Fixture.AppObject("ActiveReportsTimeout=\"300\""), Fixture.Quote(), new Points());
                 bool bShown = true;
                 List<string> dialogs = Fixture.ClosingDialogs(() => bShown = invoice.DisplayReport(sPipe, "Late", "<Report><Section><TextBox DataField=\"/Quote/Number\" /></Section></Report>",
                     "", new ActiveReportList(), ActiveReportLayoutType.ActiveReportsTwo, new List<ScriptReference>()));
-                Assert.True(writer.Join(10000));
+                Assert.True(writer.WaitForExit(10000));
                 Assert.False(bShown);
                 Assert.Contains("300 ms", Assert.Single(dialogs));
             }

@@ -300,8 +300,11 @@ namespace ZALDETIA.SchedulerNET.Tests
             RecordingDataAccess data = RecordingDataAccess.Configured("ActiveReportsTimeout=\"300\"");
             string pipe = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString());
             System.Diagnostics.Process.Start("mkfifo", pipe).WaitForExit();
-            System.Threading.Thread writer = new System.Threading.Thread(() => { System.Threading.Thread.Sleep(1500); System.IO.File.WriteAllText(pipe, "<Invoice>1001</Invoice>"); }) { IsBackground = true };
-            writer.Start();
+            // The writer is another process: Mono checks file sharing within a process once both ends' opens
+            // of the pipe return, so an in-process writer now and then lost that check to the reader.
+            System.Diagnostics.Process writer = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("sh", "-c 'sleep 1.5; cat > \"$0\"' " + pipe) { UseShellExecute = false, RedirectStandardInput = true });
+            writer.StandardInput.Write("<Invoice>1001</Invoice>");
+            writer.StandardInput.Close();
             InvoiceReportingLogic logic = new InvoiceReportingLogic(new System.Collections.ArrayList(), false, data.SchedulerConfiguration, null,
                 new ZALDETIA.ApplicationObject.clsApplicationObject { User = new ZALDETIA.User.clsUser() }, null, data);
             logic.AddDataSourcePath(pipe);
@@ -311,7 +314,7 @@ namespace ZALDETIA.SchedulerNET.Tests
 
             List<string> said = MessageBoxCloser.Answer(() => logic.FaxReportsWithoutCreatingData(new System.Collections.ArrayList { report }), dialog => DialogResult.OK);
 
-            Assert.True(writer.Join(10000));
+            Assert.True(writer.WaitForExit(10000));
             Assert.Contains("300 ms", Assert.Single(said));
             System.IO.File.Delete(pipe);
         }
