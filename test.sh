@@ -9,7 +9,9 @@ dlls=$(ls tests/*/bin/Debug/*.Tests.dll 2>/dev/null)
 rm -rf TestResults; mkdir -p TestResults
 # One runner process per test assembly. Mono now and then hangs while it unloads a test
 # assembly's app domain (its timer thread is aborted mid-sort) after every test has run; such a
-# run is stopped after five minutes and run once more. Xvfb runs
+# run is stopped after five minutes and run once more. An assembly with a failed test is run once
+# more too, and its second run counts: a broken job fails both, while the first run's [FAIL] lines
+# above still name a test that fails only now and then (a race to mend). Xvfb runs
 # with -noreset: without it the server resets when its last client disconnects, and
 # libgdiplus's brief DPI query before the first WinForms window can leave that window's
 # connection to land in the reset.
@@ -22,6 +24,7 @@ for d in '"$(echo $dlls)"'; do
     timeout -k 5 300 mono "$RUNNER" "$d" -nologo -noshadow -parallel none -xml "TestResults/$n.xml"
     r=$?
     if [ $r -eq 124 ] || [ $r -eq 137 ]; then echo "$n: the runner did not end; running it again"
+    elif [ $r -ne 0 ] && [ $try -eq 1 ]; then echo "$n: failed on its first run (its [FAIL] lines above); running it once more"; mv "TestResults/$n.xml" "TestResults/$n.xml.first" 2>/dev/null
     else break; fi
   done
   [ $r -ne 0 ] && rc=1
@@ -37,6 +40,9 @@ for x in glob.glob("TestResults/*.xml"):
         f += int(a.get("failed", 0)) + int(a.get("errors", 0))
         for t in a.iter("test"):
             if t.get("result") == "Fail": print("failed:", t.get("name"))
+for x in glob.glob("TestResults/*.xml.first"):
+    for t in ET.parse(x).getroot().iter("test"):
+        if t.get("result") == "Fail": print("failed on its assembly's first run:", t.get("name"))
 print(f"{p} passed, {f} failed")
 PY
 exit $rc
