@@ -1,4 +1,5 @@
 using System;
+using System.Diagnostics;
 using System.Threading;
 using Xunit;
 
@@ -19,14 +20,37 @@ namespace ZALDETIA.ApplicationObject.Tests
             }
         }
 
+        /// <summary>Tells when the sync's thread has traced the failure it caught.</summary>
+        private class SyncTrace : TraceListener
+        {
+            public readonly ManualResetEvent Caught = new ManualResetEvent(false);
+
+            public override void Write(string message) { }
+
+            public override void WriteLine(string message)
+            {
+                if (message.StartsWith("SyncClientData: "))
+                    Caught.Set();
+            }
+        }
+
         [Fact]
         public void AThreadedSyncWhoseServerFails_LeavesTheProgramRunning()
         {
             UnreachableServer server = new UnreachableServer();
-            new clsApplicationObject { RemoteDataAccessSQL = server }.SyncClientData(Guid.NewGuid(), true);
-            Assert.True(server.Asked.WaitOne(10000));
-            // An exception the sync's thread let go would end this process here.
-            Thread.Sleep(1000);
+            SyncTrace trace = new SyncTrace();
+            Trace.Listeners.Add(trace);
+            try
+            {
+                new clsApplicationObject { RemoteDataAccessSQL = server }.SyncClientData(Guid.NewGuid(), true);
+                Assert.True(server.Asked.WaitOne(10000));
+                // An exception the sync's thread let go would end this process before its catch traced it.
+                Assert.True(trace.Caught.WaitOne(10000));
+            }
+            finally
+            {
+                Trace.Listeners.Remove(trace);
+            }
         }
     }
 }
