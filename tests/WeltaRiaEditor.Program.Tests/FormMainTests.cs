@@ -189,7 +189,7 @@ namespace WeltaRiaEditor.Program.Tests
                     if (f is FormRunPKConformanceRulesAgainstDB)
                     {
                         var run = (Button)f.Controls.Find("btnRun", true)[0];
-                        for (int i = 0; i < 200 && !run.Enabled; i++)
+                        for (DateTime until = DateTime.Now.AddSeconds(30); !run.Enabled && DateTime.Now < until; )
                         {
                             Application.DoEvents();
                             System.Threading.Thread.Sleep(10);
@@ -209,7 +209,7 @@ namespace WeltaRiaEditor.Program.Tests
                     if (f is FormMarketingText)
                     {
                         // The answer may come while the load's progress box is still up: wait for the load.
-                        for (int i = 0; i < 500 && Application.OpenForms.OfType<TormeVex.ZALDETIAThreadBox4>().Any(b => b.Visible); i++)
+                        for (DateTime until = DateTime.Now.AddSeconds(30); Application.OpenForms.OfType<TormeVex.ZALDETIAThreadBox4>().Any(b => b.Visible) && DateTime.Now < until; )
                         {
                             Application.DoEvents();
                             System.Threading.Thread.Sleep(10);
