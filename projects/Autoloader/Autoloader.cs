@@ -74,16 +74,22 @@ namespace ZALDETIA.Autoloader
         public int Run()
         {
             string heartbeat = Path.Combine(RootDirectory, "Heartbeat");
-            System.Threading.Timer timer = new System.Threading.Timer(state => { try { File.WriteAllText(heartbeat, DateTime.Now.ToString()); } catch (IOException) { } catch (UnauthorizedAccessException) { } }, null, 0, 60000);
+            // A beat runs under the lock and only while the run goes on: Mono's Timer.Dispose(WaitHandle) signals at once,
+            // without waiting for a beat under way, which then wrote a fresh Heartbeat after the run had ended.
+            object beat = new object();
+            bool running = true;
+            System.Threading.Timer timer = new System.Threading.Timer(state => { lock (beat) if (running) try { File.WriteAllText(heartbeat, DateTime.Now.ToString()); } catch (IOException) { } catch (UnauthorizedAccessException) { } }, null, 0, 60000);
             try
             {
                 return RunUpdate();
             }
             finally
             {
-                using (ManualResetEvent stopped = new ManualResetEvent(false))
-                    if (timer.Dispose(stopped))
-                        stopped.WaitOne();
+                lock (beat)
+                {
+                    running = false;
+                    timer.Dispose();
+                }
                 if (File.Exists(heartbeat))
                     File.Delete(heartbeat);
             }
