@@ -123,6 +123,41 @@ namespace BaseCampService.Tests
         }
 
         /// <summary>
+        /// The web services at that port of this machine: they answer 503 (down) until Back holds, then that they are alive.
+        /// They listen from the first: a connection that comes in while Mono's HttpListener starts (here the service's
+        /// checks every 200 ms) meets its connection list not yet made, and the exception ends the whole process.
+        /// </summary>
+        private static System.Net.HttpListener WebServices(int iPort, Func<bool> Back)
+        {
+            System.Net.HttpListener oServer = new System.Net.HttpListener();
+            oServer.Prefixes.Add("http://127.0.0.1:" + iPort + "/");
+            oServer.Start();
+            new Thread(() =>
+            {
+                try
+                {
+                    while (true)
+                    {
+                        System.Net.HttpListenerContext oContext = oServer.GetContext();
+                        if (Back())
+                        {
+                            byte[] bReply = System.Text.Encoding.UTF8.GetBytes("<IsAliveResponse><IsAlive>true</IsAlive></IsAliveResponse>");
+                            oContext.Response.OutputStream.Write(bReply, 0, bReply.Length);
+                        }
+                        else
+                            oContext.Response.StatusCode = 503;
+                        oContext.Response.Close();
+                    }
+                }
+                catch (Exception)
+                {
+                    // stopped
+                }
+            }) { IsBackground = true }.Start();
+            return oServer;
+        }
+
+        /// <summary>
         /// A service that can't reach the web services in its ten start attempts (every 30 seconds; run here in turn)
         /// checks the connection from then on, and once the web services answer it starts BaseCampServiceRestarter.exe.
         /// </summary>
@@ -142,6 +177,8 @@ namespace BaseCampService.Tests
             File.WriteAllText(sRestarter, "#!/bin/sh\ntouch \"$(dirname \"$0\")/restarted\"\n");
             System.Diagnostics.Process.Start("chmod", "+x " + sRestarter).WaitForExit();
 
+            bool bBack = false;
+            System.Net.HttpListener oServer = WebServices(iPort, () => bBack);
             MainService oService = new MainService(new LogFile(Path.Combine(Path.Combine(sAppPath, "ServiceLogs"), "error.log")), sAppPath);
             typeof(ServiceBase).GetMethod("OnStart", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, new object[] { new string[0] });
             MethodInfo oStartupEvents = typeof(MainService).GetMethod("ProcessStartupEvents", BindingFlags.Instance | BindingFlags.NonPublic);
@@ -149,26 +186,7 @@ namespace BaseCampService.Tests
                 oStartupEvents.Invoke(oService, new object[] { null });
 
             // the web services are back
-            System.Net.HttpListener oServer = new System.Net.HttpListener();
-            oServer.Prefixes.Add("http://127.0.0.1:" + iPort + "/");
-            oServer.Start();
-            new Thread(() =>
-            {
-                try
-                {
-                    while (true)
-                    {
-                        System.Net.HttpListenerContext oContext = oServer.GetContext();
-                        byte[] bReply = System.Text.Encoding.UTF8.GetBytes("<IsAliveResponse><IsAlive>true</IsAlive></IsAliveResponse>");
-                        oContext.Response.OutputStream.Write(bReply, 0, bReply.Length);
-                        oContext.Response.Close();
-                    }
-                }
-                catch (Exception)
-                {
-                    // stopped
-                }
-            }) { IsBackground = true }.Start();
+            bBack = true;
             string sRestarted = Path.Combine(sAppPath, "restarted");
             for (int i = 0; i < 100 && !File.Exists(sRestarted); i++)
                 Thread.Sleep(100);
@@ -201,6 +219,8 @@ namespace BaseCampService.Tests
             EmailQueue.Enqueue(sAppPath, "ops@example.com", "Subject", "Body");
             string sEmail = Directory.GetFiles(Path.Combine(sAppPath, "EmailQueue"))[0];
 
+            bool bBack = false;
+            System.Net.HttpListener oServer = WebServices(iPort, () => bBack);
             MainService oService = new MainService(new LogFile(Path.Combine(Path.Combine(sAppPath, "ServiceLogs"), "error.log")), sAppPath);
             typeof(ServiceBase).GetMethod("OnStart", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, new object[] { new string[0] });
             MethodInfo oStartupEvents = typeof(MainService).GetMethod("ProcessStartupEvents", BindingFlags.Instance | BindingFlags.NonPublic);
@@ -211,26 +231,7 @@ namespace BaseCampService.Tests
             }
 
             // the web services are back 2 s after the last attempt's own tick, for 6 s: one tick of the one timer
-            System.Net.HttpListener oServer = new System.Net.HttpListener();
-            oServer.Prefixes.Add("http://127.0.0.1:" + iPort + "/");
-            oServer.Start();
-            new Thread(() =>
-            {
-                try
-                {
-                    while (true)
-                    {
-                        System.Net.HttpListenerContext oContext = oServer.GetContext();
-                        byte[] bReply = System.Text.Encoding.UTF8.GetBytes("<IsAliveResponse><IsAlive>true</IsAlive></IsAliveResponse>");
-                        oContext.Response.OutputStream.Write(bReply, 0, bReply.Length);
-                        oContext.Response.Close();
-                    }
-                }
-                catch (Exception)
-                {
-                    // stopped
-                }
-            }) { IsBackground = true }.Start();
+            bBack = true;
             Thread.Sleep(6000);
             typeof(ServiceBase).GetMethod("OnStop", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, null);
             Thread.Sleep(500);
