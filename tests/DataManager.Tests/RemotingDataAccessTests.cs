@@ -50,7 +50,7 @@ namespace DataManager.Tests
 			int connections = 0;
 			Thread accept = new Thread(() =>
 			{
-				try { while (true) { sql.AcceptSocket().Close(); Interlocked.Increment(ref connections); } }
+				try { while (true) { Socket client = sql.AcceptSocket(); Interlocked.Increment(ref connections); client.Close(); } }
 				catch (SocketException) { }
 			});
 			accept.IsBackground = true;
