@@ -27,7 +27,7 @@ namespace BaseCampCommon.Tests
             File.WriteAllText(Path.Combine(m_sAppPath, "DevConfig.xml"), "<DevConfig><WebServices>http://127.0.0.1:" + iPort + "/BaseCampServices.asmx</WebServices></DevConfig>");
         }
 
-        /// <summary>Starts the service with these advanced options and the one client; stops it once Done holds (15 s at most).</summary>
+        /// <summary>Starts the service with these advanced options and the one client; stops it once Done holds (60 s at most: on a loaded 2-core machine the service was seen to pause over 15 s between its calls).</summary>
         void RunService(string sMoreOptions, Func<bool> Done)
         {
             File.WriteAllText(Path.Combine(m_sAppPath, "BaseCampAdvancedOptions.xml"), "<BaseCampAdvancedOptions><StartupDelayMinutes>0</StartupDelayMinutes>"
@@ -38,7 +38,7 @@ namespace BaseCampCommon.Tests
 
             MainService oService = new MainService(new LogFile(Path.Combine(m_sAppPath, "ServiceLogs", "error.log")), m_sAppPath);
             typeof(ServiceBase).GetMethod("OnStart", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(oService, new object[] { new string[0] });
-            for (int i = 0; i < 150; i++)
+            for (int i = 0; i < 600; i++)
             {
                 Thread.Sleep(100);
                 try
