@@ -558,7 +558,7 @@ namespace ZALDETIA.BaseQuoteHeaderCustomControl
                 GarvaFen.ProgrammingPoints pp = this.m_programmingPoints as GarvaFen.ProgrammingPoints;
 
                 string delZone = string.Empty;
-                List<ClientDeliveryZone> deliveryZones = pp.GetDeliveryZones(m_oQuote, m_oAppObject, ref delZone);
+                List<ClientDeliveryZone> deliveryZones = pp.GetDeliveryZones(m_oQuote, m_oAppObject, out delZone);
 
                 // The submission time is converted into the server time zone so the restrictions
                 // are measured against the same clock that SetQuoteEstimatedShipDate and
@@ -585,7 +585,7 @@ namespace ZALDETIA.BaseQuoteHeaderCustomControl
                 GarvaFen.ProgrammingPoints pp = this.m_programmingPoints as GarvaFen.ProgrammingPoints;
 
                 string delZone = string.Empty;
-                List<ClientDeliveryZone> deliveryZones = pp.GetDeliveryZones(m_oQuote, m_oAppObject, ref delZone);
+                List<ClientDeliveryZone> deliveryZones = pp.GetDeliveryZones(m_oQuote, m_oAppObject, out delZone);
 
                 ExcludedDatesList excludedDates = this.m_oAppObject.DataAccess.GetAllExcludedDates();
                 int longestLeadTime = SolvaNor.SolvaNor.GetLongestLeadTime(m_oQuote);
@@ -654,9 +654,9 @@ namespace ZALDETIA.BaseQuoteHeaderCustomControl
 
         void SetFieldBaseQuoteHeaderConfiguration(BaseQuoteHeaderField Field, Panel Panel, Label Label, Control Control, bool Manufacturer, clsUser User)
         {
-            // Visibility is decided with the quote's child type, or Standard when there is no
-            // quote.
-            Panel.Visible = QuoteHeaderStatic.GetControlVisibility(Field, DealerClientType.NotSet_or_NoInstance, StandardQuoteHeaderFieldVisibilityOptions.Alphawin, User, m_oQuote != null ? m_oQuote.ChildType : ChildQuoteTypes.Standard);
+            // Visibility is decided with the quote's child type, or None (a standard quote) when
+            // there is no quote.
+            Panel.Visible = QuoteHeaderStatic.GetControlVisibility(Field, DealerClientType.NotSpecified, StandardQuoteHeaderFieldVisibilityOptions.Alphawin, User, m_oQuote != null ? m_oQuote.ChildType : ChildQuoteTypes.None);
             // The enabled state depends on whether the user is a manufacturer and on the user's
             // rights for the field.
             QuoteHeaderStatic.SetFieldEnabled(Field, null, null, false, Manufacturer, null, null, Control, null, User);
@@ -689,7 +689,7 @@ namespace ZALDETIA.BaseQuoteHeaderCustomControl
                 GarvaFen.ProgrammingPoints pp = this.m_programmingPoints as GarvaFen.ProgrammingPoints;
 
                 string delZone = string.Empty;
-                List<ClientDeliveryZone> deliveryZones = pp.GetDeliveryZones(m_oQuote, m_oAppObject, ref delZone);
+                List<ClientDeliveryZone> deliveryZones = pp.GetDeliveryZones(m_oQuote, m_oAppObject, out delZone);
 
                 ExcludedDatesList excludedDates = this.m_oAppObject.DataAccess.GetAllExcludedDates();
                 int longestLeadTime = SolvaNor.SolvaNor.GetLongestLeadTime(m_oQuote);

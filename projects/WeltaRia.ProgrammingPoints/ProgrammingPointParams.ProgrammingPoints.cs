@@ -133,6 +133,8 @@ namespace WeltaRia.ProgrammingPoints
 
         public Control FieldChanged { get; set; }
         public bool RefreshLines { get; set; }
+        /// <summary>The header is filling its fields for a quote, not the user changing one.</summary>
+        public bool IsLoading { get; set; }
     }
 
     public class FilterClientShippingAddressParameters : BaseProgrammingPointParams

@@ -10,9 +10,45 @@ namespace ZALDETIA.Controls.ZALDETIACalendarControl
     /// </summary>
     public class DatePicker : Control
     {
-        public DateTime Value { get; set; }
+        private DateTime m_dtValue;
+
+        public DateTime Value
+        {
+            get { return m_dtValue; }
+            set
+            {
+                if (m_dtValue != value)
+                {
+                    m_dtValue = value;
+                    DateChanged?.Invoke(this, EventArgs.Empty);
+                }
+            }
+        }
+
+        /// <summary>Raised when Value changes.</summary>
+        public event EventHandler DateChanged;
+
+        /// <summary>The excluded days are not offered for choosing (069's ship date sets it).</summary>
+        public bool LockExcludedDays { get; set; }
 
         public ExcludedDays ExcludedDays { get; } = new ExcludedDays();
+
+        /// <summary>
+        /// The first day from MinDate (today when there is none) to MaxDate that is not excluded;
+        /// DateTime.MinValue when every day is.
+        /// </summary>
+        public DateTime FirstAvailDate()
+        {
+            DateTime day = ExcludedDays.MinDate == DateTime.MinValue ? DateTime.Today : ExcludedDays.MinDate.Date;
+            for (; day <= ExcludedDays.MaxDate; day = day.AddDays(1))
+            {
+                if (!ExcludedDays.Contains(day) && !ExcludedDays.ExcludedDayList.Contains(day) && !ExcludedDays.ExcludedDaysoftheWeek.Contains(day.DayOfWeek))
+                    return day;
+                if (day.Date == DateTime.MaxValue.Date)
+                    break;
+            }
+            return DateTime.MinValue;
+        }
     }
 
     /// <summary>The days a DatePicker refuses, and the range it allows.</summary>

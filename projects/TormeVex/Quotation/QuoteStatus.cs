@@ -45,5 +45,6 @@ namespace TormeVex.Quotation
         PendingClientOrder,
         New,
         Dissected,
+        Submitted,
     }
 }

@@ -1,0 +1,20 @@
+// Written from its callers (069's BrileLinControl); in no part.
+namespace ZALDETIA.IASIQuoteHeader
+{
+    /// <summary>What a custom header control is filled from.</summary>
+    public interface IBaseQuoteHeaderCustomControlParams
+    {
+        /// <summary>The XML the control wrote for the quote (its QuoteHeaderXML); empty for a new quote.</summary>
+        string CustomXML { get; }
+    }
+
+    public class BaseQuoteHeaderCustomControlParams : IBaseQuoteHeaderCustomControlParams
+    {
+        public BaseQuoteHeaderCustomControlParams(string customXML)
+        {
+            CustomXML = customXML;
+        }
+
+        public string CustomXML { get; private set; }
+    }
+}
