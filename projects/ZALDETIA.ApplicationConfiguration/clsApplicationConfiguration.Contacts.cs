@@ -31,6 +31,8 @@ namespace ZALDETIA.ApplicationConfiguration
         public bool ShowSoldToCommentsTab { get; private set; } = true;
         public bool HideSoldToBillingTab { get; private set; }
         public List<string> SoldToAddressesTabOrder { get; private set; } = new List<string>();
+        /// <summary>The brands (comma separated names) whose lines, once a quote has any, show its job site delivery (069's header).</summary>
+        public List<string> DisplayJobSiteDeliveryByBrandWhenExistLineItems { get; private set; } = new List<string>();
         public ControlStateEnum SoldToTabShowName { get; private set; }
         public ControlStateEnum SoldToTabShowPhone { get; private set; }
         public ControlStateEnum SoldToTabShowFax { get; private set; }
@@ -68,6 +70,9 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "SoldToAddressesTabOrder":
                     SoldToAddressesTabOrder = new List<string>(sValue.Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries));
                     SoldToAddressesTabOrder = SoldToAddressesTabOrder.ConvertAll(s => s.Trim());
+                    break;
+                case "DisplayJobSiteDeliveryByBrandWhenExistLineItems":
+                    DisplayJobSiteDeliveryByBrandWhenExistLineItems = new List<string>(sValue.Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries)).ConvertAll(s => s.Trim());
                     break;
                 case "SoldToTabShowName": if (bIsState) SoldToTabShowName = eState; break;
                 case "SoldToTabShowPhone": if (bIsState) SoldToTabShowPhone = eState; break;

@@ -57,6 +57,12 @@ namespace ZALDETIA.IDataAccess
 
         TormeVex.Brands.CPBrandList GetAllBrands(bool ActiveBrandsOnly);
 
+        /// <summary>The brand's name in the PK version of the configurator type; empty when it has none there.</summary>
+        string GetBrandName(int ConfiguratorType, int PKVersion, int BrandID);
+
+        /// <summary>The configurator's type; 0 when no configurator has the ID.</summary>
+        TormeVex.ConfiguratorTypes GetConfiguratorType(Guid ConfiguratorID);
+
         /// <summary>The pricing profile with its preferences; null when there is none with that ID.</summary>
         TormeVex.Preferences.PricingProfile GetPricingProfile(int ProfileID);
     }

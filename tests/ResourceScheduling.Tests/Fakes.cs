@@ -89,6 +89,8 @@ namespace ResourceScheduling.Tests
         public System.Collections.ArrayList GetClientsForUser(Guid UserID, bool bManufacturer, bool DisplayIntegrationID) { throw new NotSupportedException(); }
         public POLineItemStatusCodeList GetPOHeaderStatusCodes() { throw new NotSupportedException(); }
         public TormeVex.Brands.CPBrandList GetAllBrands(bool ActiveBrandsOnly) { throw new NotSupportedException(); }
+        public string GetBrandName(int ConfiguratorType, int PKVersion, int BrandID) { throw new NotSupportedException(); }
+        public TormeVex.ConfiguratorTypes GetConfiguratorType(Guid ConfiguratorID) { throw new NotSupportedException(); }
         public TormeVex.Preferences.PricingProfile GetPricingProfile(int ProfileID) { throw new NotSupportedException(); }
     }
 
