@@ -601,6 +601,7 @@ namespace TormeVex
         Default,
         DEC,
         TouchQuoteForWindowsConfigurator,
+        Izon_IC,
         WinDoor = WindowAndDoor,
         Window = WindowAndDoor,
         Services = ServiceOrder,

@@ -17,6 +17,7 @@ using System.Windows.Media;
 using System.Windows.Media.Imaging;
 
 namespace WeltaRia.UI {
+    using Point = System.Windows.Point; // the model's WeltaRia.Point would be found first
     /// <summary>
     /// Interaction logic for ProductTreeAndImagesControl.xaml
     /// </summary>
@@ -180,7 +181,7 @@ namespace WeltaRia.UI {
                 bool bPartsValue = false;
 
                 switch (oType) {
-                    case ProductTreeImageType.Windowset:
+                    case ProductTreeImageType.WindowSet:
                         WindowSetImages oWindowset = (WindowSetImages)oIProductTreeImage;
                         // When numbers are shown, the label takes the form "Name [ID]". For
                         // example, Name "Casement" with WindowSetID 42 becomes "Casement [42]".
@@ -980,7 +981,7 @@ namespace WeltaRia.UI {
                 }
                 if (oSelectionQuestion != null) {
                     QuestionTypes oQuestionType = oSelectionQuestion.QuestionType;
-                    if (oQuestionType == QuestionTypes.SingleSelection || oQuestionType == QuestionTypes.Informational) {
+                    if (oQuestionType == QuestionTypes.SingleSelect || oQuestionType == QuestionTypes.Informational) {
                         // The limit of 11 buttons allows keys 1 to 9, 0 for "10" and O for the
                         // last. Extra visible answers are dropped, and unfilled slots stay null in
                         // the array.
@@ -1036,12 +1037,12 @@ namespace WeltaRia.UI {
             ProductTreeImageType oType = oIProductTreeImage.Type;
             bool bAutoFocusFirstEntryForNextImageSearch = false;
             switch (oType) {
-                case ProductTreeImageType.Windowset:
+                case ProductTreeImageType.WindowSet:
                     if (WindowsetChosen != null) {
                         WindowsetChosen((WindowSetImages)oIProductTreeImage, SelectedItem.WindowSetForNumberWideDisplay, NumberWideAnswer);
                     }
                     break;
-                case ProductTreeImageType.QuickCode:
+                case ProductTreeImageType.Quickcode:
                     if (QuickCodeChosen != null) {
                         QuickCodeChosen((QuickCodeInTree)oIProductTreeImage);
                     }
@@ -1062,7 +1063,7 @@ namespace WeltaRia.UI {
 
             // Timing is recorded for non-windowset choices only, from before the event until after
             // its handlers return.
-            if (oType != ProductTreeImageType.Windowset && ConfigAppObject != null) {
+            if (oType != ProductTreeImageType.WindowSet && ConfigAppObject != null) {
                 if (ConfigAppObject.RecordPerformanceData) {
                     if (AddPerformanceDataStatic.AddPerformanceDataObject != null) {
                         AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(oStartTime, DateTime.Now, TimedInfoOperation.ProductSelectionFormEntrySelected, true, ConfiguratorTypes.Izon_IC, string.Empty, ConfigAppObject.ConfiguratorSessionID, false);

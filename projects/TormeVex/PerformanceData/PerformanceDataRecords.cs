@@ -25,6 +25,7 @@ namespace TormeVex.PerformanceData
         AlternateCreation,
         QuoteFormDisplayRefresh,
         CopyAndSaveQuote,
+        ProductSelectionFormEntrySelected,
     }
 
     /// <summary>The operations whose totals are counted.</summary>

@@ -161,6 +161,7 @@ namespace WeltaRia
         Standard,
         BlankableDiscrete,
         Numeric_Answers_With_Text_Input,
+        Informational,
         numeric = Numeric,
         text = TEXT,
         textbox = TextBox,
