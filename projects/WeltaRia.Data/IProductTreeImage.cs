@@ -4,5 +4,10 @@ namespace WeltaRia.BusinessLogic
     public interface IProductTreeImage
     {
         ProductTreeImageType Type { get; }
+
+        /// <summary>Its picture: the file at ImageRelativePath under ImageBasePath, else ImageStream (200's image load).</summary>
+        string ImageBasePath { get; }
+        string ImageRelativePath { get; }
+        System.IO.Stream ImageStream { get; }
     }
 }

@@ -5,5 +5,7 @@ namespace WeltaRia.BusinessLogic
     {
         WindowSet,
         Quickcode,
+        Tree,
+        TreeNode,
     }
 }

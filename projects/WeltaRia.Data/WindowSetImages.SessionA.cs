@@ -8,5 +8,26 @@ namespace WeltaRia.Data
         {
             get { return ProductTreeImageType.WindowSet; }
         }
+
+        /// <summary>A window set's picture is its stored image, read from its start each time it is shown.</summary>
+        public string ImageBasePath
+        {
+            get { return null; }
+        }
+
+        public string ImageRelativePath
+        {
+            get { return null; }
+        }
+
+        public System.IO.Stream ImageStream
+        {
+            get
+            {
+                if (Image != null)
+                    Image.Position = 0;
+                return Image;
+            }
+        }
     }
 }

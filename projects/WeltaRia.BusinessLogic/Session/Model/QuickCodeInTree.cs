@@ -14,5 +14,18 @@ namespace WeltaRia.BusinessLogic
         {
             get { return ProductTreeImageType.Quickcode; }
         }
+
+        /// <summary>The quick code's picture is its product tree image under the images folder.</summary>
+        public string ImageBasePath { get; set; }
+
+        public string ImageRelativePath
+        {
+            get { return QuickCode.ProductTreeImageRelativePath; }
+        }
+
+        public System.IO.Stream ImageStream
+        {
+            get { return null; }
+        }
     }
 }
