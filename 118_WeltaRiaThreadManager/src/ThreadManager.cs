@@ -85,7 +85,7 @@ namespace WeltaRia.ThreadManager
             // The application path is the folder that holds this assembly. It is used for worker
             // logs and the three lazily created log files.
             m_sAppPath = typeof(ThreadManager).Assembly.Location;
-            m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf("\\"));
+            m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf(System.IO.Path.DirectorySeparatorChar));
 
             this.oAppObject = AppObject;
 

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using TormeVex;
 using TormeVex.Quotation;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;
@@ -8,19 +9,69 @@ using ZALDETIA.ApplicationObject;
 namespace WeltaRia.ZALDETIAMessageManager
 {
     /// <summary>
-    /// Sends the user's changed local quotes to the server. Here it uploads one quote when asked
-    /// (DoProcessQuote); the upload runs through the quote web service.
+    /// Sends the user's changed local quotes to the server: one quote when asked (DoProcessQuote,
+    /// the vendor host's and the copy's), and, as the client's thread (118's ThreadManager), each
+    /// interval every local quote the user changed but the one open, telling the client of each
+    /// (RecieveMessage). The upload runs through the quote web service.
     /// </summary>
-    public class UploadQuoteThread : IDisposable
+    public class UploadQuoteThread : MessageManagerThread
     {
-        private readonly clsApplicationObject m_oAppObject;
+        public delegate void OnRecieveMessageHandler(bool RefreshLineItemControl, Guid QuoteID);
+        public event OnRecieveMessageHandler RecieveMessage;
+
         private readonly AProgrammingPoints m_oProgrammingPoints;
 
         public UploadQuoteThread(clsApplicationObject AppObject, AProgrammingPoints ProgrammingPoints)
+            : this(0, AppObject, null, ProgrammingPoints)
         {
-            m_oAppObject = AppObject;
+        }
+
+        public UploadQuoteThread(int Interval, clsApplicationObject AppObject, string AppPath, AProgrammingPoints ProgrammingPoints)
+            : base(Interval, AppObject, AppPath)
+        {
             m_oProgrammingPoints = ProgrammingPoints;
             ErrorMessages = new List<string>();
+        }
+
+        /// <summary>When set, the client's contacts are synchronized before each cycle's uploads.</summary>
+        public IContactSyncable ContactSyncObject { get; set; }
+
+        /// <summary>One last cycle, on the closing client's own thread.</summary>
+        public void ForceRunOnClosing()
+        {
+            try
+            {
+                DoWork();
+            }
+            catch (Exception e)
+            {
+                PostError(e.Message);
+            }
+        }
+
+        protected override void DoWork()
+        {
+            lock (m_lQuotes)
+            {
+                m_lQuotes.Clear();
+                foreach (QuoteInfo oQuote in m_oAppObject.LocalDataAccess.GetQuoteIDs())
+                    if (!IsOpenQuote(oQuote.QuoteID) && m_oAppObject.LocalDataAccess.GetQuoteDirtyBit(oQuote.QuoteID) == LocalQuoteDirtyBit.Changed)
+                        m_lQuotes.Add(oQuote.QuoteID);
+            }
+            if (m_lQuotes.Count > 0 && ContactSyncObject != null)
+                ContactSyncObject.PerformContactSync();
+            Guid gQuoteID;
+            while (NextQuote(out gQuoteID))
+            {
+                ErrorMessages.Clear();
+                if (DoProcessQuote(gQuoteID, false))
+                {
+                    if (RecieveMessage != null)
+                        RecieveMessage(false, gQuoteID);
+                }
+                else
+                    PostError(string.Join(Environment.NewLine, ErrorMessages));
+            }
         }
 
         public List<string> ErrorMessages { get; private set; }
@@ -58,10 +109,6 @@ namespace WeltaRia.ZALDETIAMessageManager
                 ErrorMessages.Add("Quote " + QuoteID + " could not be uploaded: " + e.Message);
                 return false;
             }
-        }
-
-        public void Dispose()
-        {
         }
     }
 }
