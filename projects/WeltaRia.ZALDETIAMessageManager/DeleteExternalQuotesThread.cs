@@ -12,7 +12,7 @@ namespace WeltaRia.ZALDETIAMessageManager
     /// step with the server: each interval, a local quote that the server changed since, and that
     /// the user has neither open nor changed here, is handed to the client to download again
     /// (DownloadQuote); once each clean-up interval (and at the start, when asked), the local quotes
-    /// the server no longer has are deleted here, the client told of each (RecieveMessage) and of
+    /// that came from the server (they have its time) and that it no longer has are deleted here, the client told of each (RecieveMessage) and of
     /// the changed contacts, and the message download is run.
     /// </summary>
     public class DeleteExternalQuotesThread : MessageManagerThread
@@ -53,13 +53,14 @@ namespace WeltaRia.ZALDETIAMessageManager
                 if (IsOpenQuote(gQuoteID) || m_oAppObject.LocalDataAccess.GetQuoteDirtyBit(gQuoteID) == LocalQuoteDirtyBit.Changed)
                     continue;
                 DateTime dtServer = DateTime.MinValue;
+                DateTime dtLocal = m_oAppObject.LocalDataAccess.GetLastUpdateTime(gQuoteID);
                 ReturnCodes eResult = m_oAppObject.RemoteDataAccess.GetQuoteLastUpdated(gQuoteID, ref dtServer);
-                if (eResult == ReturnCodes.NoRecordsFound && bCleanup)
+                if (eResult == ReturnCodes.NoRecordsFound && bCleanup && dtLocal > DateTime.MinValue)
                 {
                     if (m_oAppObject.LocalDataAccess.DeleteQuote(gQuoteID))
                         lDeleted.Add(gQuoteID);
                 }
-                else if (eResult == ReturnCodes.Success_QueryFound && dtServer > m_oAppObject.LocalDataAccess.GetLastUpdateTime(gQuoteID) && DownloadQuote != null)
+                else if (eResult == ReturnCodes.Success_QueryFound && dtServer > dtLocal && DownloadQuote != null)
                     DownloadQuote(gQuoteID, true, true, true, true);
                 else if (eResult != ReturnCodes.Success_QueryFound && eResult != ReturnCodes.NoRecordsFound)
                     PostError("The server could not say when quote " + gQuoteID + " was updated: " + eResult);
