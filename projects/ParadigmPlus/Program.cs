@@ -56,7 +56,13 @@ namespace WeltaRia.ClientApplication
             // Mono, which takes this program as not interactive, ends it (Application.Exit): as WinForms does, it is shown, and Ignore goes on.
             Application.ThreadException -= ShowThreadException;
             Application.ThreadException += ShowThreadException;
+            // The client's background threads (118): PK cache, preload, translations, messages, quote upload and cache.
+            WeltaRia.ThreadManager.ThreadManager oThreads = new WeltaRia.ThreadManager.ThreadManager(oAppObject, oProgrammingPoints);
+            oThreads.Initialize();
+            oThreads.StartThreads(oThreads.CreateAllThreads());
             Application.Run(oForm);
+            oThreads.ForceRunUploadQuoteThreadOnClosing();
+            oThreads.Dispose();
             return 0;
         }
 

@@ -39,6 +39,11 @@ namespace WeltaRia.Log
             m_bUseBlockLock = useBlockLock;
         }
 
+        /// <summary>118's thread logs: daysToKeep is how many days a log keeps (not used here).</summary>
+        public LogUtility(string logDirectory, string logFileName, bool useBlockLock, int daysToKeep) : this(logDirectory, logFileName, useBlockLock)
+        {
+        }
+
         public LogUtility(string logDirectory, string logFileName, bool useBlockLock, LogLevel defaultLogLevel) : this(logDirectory, logFileName, useBlockLock)
         {
             m_sLevel = defaultLogLevel + " ";

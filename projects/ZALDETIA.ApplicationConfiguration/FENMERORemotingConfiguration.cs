@@ -1,7 +1,7 @@
 namespace ZALDETIA.ApplicationConfiguration
 {
     /// <summary>
-    /// Immutable holder of where the FENMERO remoting server listens: tcp://IPAddress:PortNumber/ServerName.
+    /// Where the FENMERO remoting server listens: tcp://IPAddress:PortNumber/ServerName.
     /// </summary>
     public class FENMERORemotingConfiguration
     {
@@ -17,5 +17,8 @@ namespace ZALDETIA.ApplicationConfiguration
         public int PortNumber { get; }
 
         public string ServerName { get; }
+
+        /// <summary>Whether the client works through this server (118's threads slow down under it).</summary>
+        public bool Enabled { get; set; }
     }
 }

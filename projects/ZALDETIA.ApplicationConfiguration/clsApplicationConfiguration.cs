@@ -358,6 +358,14 @@ namespace ZALDETIA.ApplicationConfiguration
                     }
                     break;
                 case "UseSharedAppFolderForTerminalServices": UseSharedAppFolderForTerminalServices = bValue; break;
+                // The client's background threads (118's ThreadManager).
+                case "PreLoadConfiguratorData": PreLoadConfiguratorData = bValue; break;
+                case "PKCacheEnabled": PKCacheEnabled = bValue; break;
+                case "AutoUploadQuotes": AutoUploadQuotes = bValue; break;
+                case "DeleteExternalQuotesOnThread": DeleteExternalQuotesOnThread = bValue; break;
+                case "ForceTerminalServicesShutdown": ForceTerminalServicesShutdown = bValue; break;
+                case "SynchronizeExternalUserDownloadedQuotesIntervalMinutes": if (bIsInt) SynchronizeExternalUserDownloadedQuotesIntervalMinutes = iValue; break;
+                case "UploadQuoteThreadTime": if (bIsInt) UploadQuoteThreadTime = iValue; break;
                 case "SharedDatabasesForTerminalServices":
                     SharedDatabasesForTerminalServices eShared;
                     if (Enum.TryParse(sValue, out eShared))

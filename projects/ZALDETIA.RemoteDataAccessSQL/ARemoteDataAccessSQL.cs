@@ -14,7 +14,7 @@ namespace ZALDETIA.IDataAccess
     /// The server database's data access: what RemoteDataAccessSQL (part 173) does, as its callers
     /// reach it through the app object. Initialize sets the connection string that every call uses.
     /// </summary>
-    public abstract partial class ARemoteDataAccessSQL : IDataAccess, System.IDisposable
+    public abstract partial class ARemoteDataAccessSQL : IDataAccess, IMessagesDataAccess, System.IDisposable
     {
         /// <summary>The server database's connection string, set by Initialize.</summary>
         public string ConnectionString { get; private set; }

@@ -1,0 +1,9 @@
+namespace ZALDETIA.User
+{
+    /// <summary>Written from 118's ThreadManager; in no part.</summary>
+    public partial class clsUser
+    {
+        /// <summary>The user's quote cache options, which the threads' local data access takes.</summary>
+        public ZALDETIA.LocalDataAccess.CacheOptions CacheOptions { get; set; } = new ZALDETIA.LocalDataAccess.CacheOptions();
+    }
+}
