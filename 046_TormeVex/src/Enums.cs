@@ -391,6 +391,7 @@ namespace TormeVex
         ActiveInactive,
         ActiveOnly,
         InactiveOnly,
+        eNone = All,
     }
 
     /// <summary>
@@ -604,6 +605,7 @@ namespace TormeVex
         Izon_IC,
         WinDoor = WindowAndDoor,
         Window = WindowAndDoor,
+        Genesis2ConfigPaneWindowAndDoor = WindowAndDoor,
         Services = ServiceOrder,
     }
 

@@ -26,6 +26,8 @@ namespace WeltaRia.ClientApplication
         }
 
         public AlternateChangeTypes ChangeType { get; set; }
+        /// <summary>The alternate's comment (078's suggestions give one; no part reads it).</summary>
+        public string Comment { get; set; }
         /// <summary>The answers changed, by brand (GlobalChanges).</summary>
         public GlobalChangeOptions GlobalChangeOptions { get; set; }
         /// <summary>The series the lines move to (GlobalChangesSeries).</summary>

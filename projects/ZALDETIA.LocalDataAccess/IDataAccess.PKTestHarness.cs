@@ -9,5 +9,7 @@ namespace ZALDETIA.IDataAccess
         TormeVex.Preferences.QuotingPreferences GetClientPreferences(Guid ClientID);
         TormeVex.Quotation.MarkupTypes GetClientMarkupType(Guid ClientID);
         TormeVex.NameValue.NameGUIDList GetClientsForUser(Guid UserID, bool bManufacturer, bool DisplayIntegrationID, TormeVex.ClientFilter filter);
+        /// <summary>The clients whose fields equal the search's texts (078's suggestion reads a client's row; the server data access holds it).</summary>
+        System.Data.DataSet GetAllClients(bool IsManufacturer, TormeVex.ClientFilter filter, TormeVex.NameValue.SqlSearchList searchFields);
     }
 }

@@ -1,4 +1,6 @@
 using System;
+using System.Data;
+using System.Data.Common;
 using TormeVex;
 using TormeVex.NameValue;
 
@@ -31,6 +33,29 @@ namespace ZALDETIA.LocalDataAccess
             var clients = new NameGUIDList();
             foreach (NameGUID client in GetClientsForUser(UserID, bManufacturer, DisplayIntegrationID))
                 clients.Add(client);
+            return clients;
+        }
+
+        /// <summary>
+        /// The local Clients rows whose fields equal each search's text (a field the table lacks
+        /// matches none); the local table holds no active flag, so the filter keeps all.
+        /// </summary>
+        public DataSet GetAllClients(bool IsManufacturer, ClientFilter filter, SqlSearchList searchFields)
+        {
+            DataTable table = new DataTable("Clients");
+            lock (m_oLockObject)
+            {
+                using (DbConnection connection = GetDBConnection())
+                using (DbCommand command = Command("SELECT * FROM Clients", connection, new object[0]))
+                using (DbDataReader reader = command.ExecuteReader())
+                    table.Load(reader);
+            }
+            foreach (DataRow row in table.Select())
+                if (searchFields != null && searchFields.Exists(search => !table.Columns.Contains(search.FieldName) || row[search.FieldName].ToString() != search.Search))
+                    row.Delete();
+            table.AcceptChanges();
+            DataSet clients = new DataSet();
+            clients.Tables.Add(table);
             return clients;
         }
     }

@@ -86,6 +86,7 @@ namespace ResourceScheduling.Tests
         public Guid UserID { get { throw new NotSupportedException(); } set { throw new NotSupportedException(); } }
         public Guid GetConfiguratorID(ConfiguratorTypes type) { throw new NotSupportedException(); }
         public ZALDETIA.IDataAccess.QuoteLimitedInfo GetQuoteLimitedInfo(Guid QuoteID, bool LoadChildren) { throw new NotSupportedException(); }
+        public System.Data.DataSet GetAllClients(bool IsManufacturer, TormeVex.ClientFilter filter, TormeVex.NameValue.SqlSearchList searchFields) { throw new NotSupportedException(); }
         public System.Collections.ArrayList GetClientsForUser(Guid UserID, bool bManufacturer, bool DisplayIntegrationID) { throw new NotSupportedException(); }
         public POLineItemStatusCodeList GetPOHeaderStatusCodes() { throw new NotSupportedException(); }
         public TormeVex.Brands.CPBrandList GetAllBrands(bool ActiveBrandsOnly) { throw new NotSupportedException(); }

@@ -122,7 +122,7 @@ namespace TorraTo.LineItemContainerBottomModule
         /// <param name="suggestion">Suggestion to create the alternate from</param>
         public bool CreateAlternateSeries(SuggestionWhole suggestion)
         {
-            return TorraTo.Modules.SuggestionsSharedLibrary.RaiseCreateAlternateSeries(CurrentQuote, AppObject, suggestion, GlobalEventAggregator);
+            return SuggestionsSharedLibrary.RaiseCreateAlternateSeries(CurrentQuote, AppObject, suggestion, GlobalEventAggregator);
         }
 
         /// <summary>
@@ -133,7 +133,7 @@ namespace TorraTo.LineItemContainerBottomModule
         {
             // Raised on the global aggregator through the shared library. The returned flag
             // decides whether the view shows its failure message.
-            return TorraTo.Modules.SuggestionsSharedLibrary.RaiseCreateAlternateAnswer(CurrentQuote, AppObject, suggestion , GlobalEventAggregator);
+            return SuggestionsSharedLibrary.RaiseCreateAlternateAnswer(CurrentQuote, AppObject, suggestion , GlobalEventAggregator);
         }
     }
 }

@@ -313,9 +313,7 @@ namespace TorraTo.LineItemContainerBottomModule
 
         public override void LoadSerialization(System.Xml.XmlNode rootNode)
         {
-            // Reads the children of the first child of rootNode, not of rootNode itself, so the
-            // node passed in must wrap the SuggestionBaseChange element one level down.
-            foreach (System.Xml.XmlNode innerNode in rootNode.ChildNodes[0].ChildNodes)
+            foreach (System.Xml.XmlNode innerNode in rootNode.ChildNodes)
             {
                 if (innerNode.NodeType == System.Xml.XmlNodeType.Element)
                 {
@@ -366,9 +364,7 @@ namespace TorraTo.LineItemContainerBottomModule
 
         public override void LoadSerialization(System.Xml.XmlNode rootNode)
         {
-            // Same one-level-down rule as SuggestionSeriesChange: the change's fields are read
-            // from rootNode's first child.
-            foreach (System.Xml.XmlNode innerNode in rootNode.ChildNodes[0].ChildNodes)
+            foreach (System.Xml.XmlNode innerNode in rootNode.ChildNodes)
             {
                 if (innerNode.NodeType == System.Xml.XmlNodeType.Element)
                 {

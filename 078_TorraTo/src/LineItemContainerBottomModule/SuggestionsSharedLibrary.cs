@@ -37,7 +37,7 @@ namespace TorraTo.LineItemContainerBottomModule
             args.Options.Comment = "Created from suggestion: Try " + ((SuggestionSeriesChange)suggestion.SuggestionChanges[0]).SeriesTo;
             args.Options.QuotationName = quote.QuotationName + " - " + ((SuggestionSeriesChange)suggestion.SuggestionChanges[0]).SeriesTo + " Alternate";
             args.Options.LineItemMastersToCopy = null; // copy all lines
-            args.Options.ChangeType = CreateAlternateOptions.AlternateChangeTypes.SeriesChange;
+            args.Options.ChangeType = CreateAlternateOptions.AlternateChangeTypes.GlobalChangesSeries;
             args.Options.SeriesChangeOptions = new ZALDETIA.GlobalChanges.GlobalSeriesChangeOptions();
             args.Options.SeriesChangeOptions.NewSeries = ((SuggestionSeriesChange)suggestion.SuggestionChanges[0]).SeriesTo;
             // Null means every line in the copied quote gets the new series, limited by the
@@ -66,7 +66,7 @@ namespace TorraTo.LineItemContainerBottomModule
             args.Options.Comment = "Created from suggestion: " + suggestion.Name;
             args.Options.QuotationName = quote.QuotationName + " - " + suggestion.Name;
             args.Options.LineItemMastersToCopy = null; // copy all lines
-            args.Options.ChangeType = CreateAlternateOptions.AlternateChangeTypes.PropertyChange;
+            args.Options.ChangeType = CreateAlternateOptions.AlternateChangeTypes.GlobalChanges;
 
             // The options key changes by brand ID, so all answer changes go into one list under
             // the single suggestion.BrandID.

@@ -1,0 +1,15 @@
+using System;
+using System.Collections.Generic;
+
+namespace WeltaRia.ProgrammingPoints
+{
+    /// <summary>
+    /// Written from 078's suggestions (in no part): the lines of one line item master that a
+    /// change is to reach.
+    /// </summary>
+    public class LineItemsForMaster
+    {
+        public Guid LineItemMasterID { get; set; }
+        public List<Guid> LineItemIDs { get; set; }
+    }
+}
