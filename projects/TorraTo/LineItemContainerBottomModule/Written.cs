@@ -6,7 +6,6 @@ using TormeVex.Quotation;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CustomUIFramework.Events;
-using ZALDETIA.GlobalChanges;
 
 // Written from 078's line item container bottom module (in no part), with only what it calls.
 
@@ -24,29 +23,6 @@ namespace ApplicationQuery.Broker
         public static ABTestEvaluator CreateABTestEvaluator(clsQuotation quote, clsApplicationObject appObject, AProgrammingPoints programmingPoints)
         {
             return new ABTestEvaluator(quote.TestCodes, appObject.GetABTestDefinitions(), null);
-        }
-    }
-}
-
-namespace ZALDETIA.GlobalChanges
-{
-    /// <summary>
-    /// GCNewWorkFlow's lines of a master: written here, as an extension, since its project
-    /// (ZALDETIA.UpdatePK) is not this module's; it belongs in GCNewWorkFlow.
-    /// </summary>
-    public static class GCNewWorkFlowCandidateLines
-    {
-        /// <summary>
-        /// The master's lines of the configurator (ID and type) that a global change may reach: not
-        /// deleted or canceled; none of a locked master unless includeLocked (as GetCandidates).
-        /// </summary>
-        public static List<clsLineItem> GetCandidateLinesForGlobalChanges(this GCNewWorkFlow workflow, clsLineItemMaster lim, Guid configuratorID,
-            ConfiguratorTypes configuratorType, bool includeLocked)
-        {
-            if (lim.IsLocked && !includeLocked)
-                return new List<clsLineItem>();
-            return lim.LineItems.FindAll(line => !line.Deleted && line.Canceled != CanceledStatus.Canceled
-                && line.ConfiguratorID == configuratorID && line.ConfiguratorType == configuratorType);
         }
     }
 }
