@@ -28,12 +28,7 @@ namespace WeltaRia.ZALDETIAMessageManager
 
         protected override void DoWork()
         {
-            lock (m_lQuotes)
-            {
-                m_lQuotes.Clear();
-                foreach (QuoteInfo oQuote in m_oLocalDataAccess.GetQuoteIDs())
-                    m_lQuotes.Add(oQuote.QuoteID);
-            }
+            ListLocalQuotes(m_oLocalDataAccess, null);
             Guid gQuoteID;
             while (NextQuote(out gQuoteID))
             {

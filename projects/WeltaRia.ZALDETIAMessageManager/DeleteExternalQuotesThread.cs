@@ -40,12 +40,7 @@ namespace WeltaRia.ZALDETIAMessageManager
         protected override void DoWork()
         {
             bool bCleanup = (DateTime.UtcNow - m_dtLastCleanup).TotalMilliseconds >= m_iCleanupInterval;
-            lock (m_lQuotes)
-            {
-                m_lQuotes.Clear();
-                foreach (QuoteInfo oQuote in m_oAppObject.LocalDataAccess.GetQuoteIDs())
-                    m_lQuotes.Add(oQuote.QuoteID);
-            }
+            ListLocalQuotes(m_oAppObject.LocalDataAccess, null);
             List<Guid> lDeleted = new List<Guid>();
             Guid gQuoteID;
             while (NextQuote(out gQuoteID))

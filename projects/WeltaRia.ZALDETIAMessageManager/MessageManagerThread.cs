@@ -85,6 +85,18 @@ namespace WeltaRia.ZALDETIAMessageManager
                 m_lQuotes.Clear();
         }
 
+        /// <summary>Makes the job's list the local quotes that Take accepts (all of them when it is null).</summary>
+        protected void ListLocalQuotes(ZALDETIA.LocalDataAccess.clsDataAccess LocalDataAccess, Func<Guid, bool> Take)
+        {
+            lock (m_lQuotes)
+            {
+                m_lQuotes.Clear();
+                foreach (TormeVex.QuoteInfo oQuote in LocalDataAccess.GetQuoteIDs())
+                    if (Take == null || Take(oQuote.QuoteID))
+                        m_lQuotes.Add(oQuote.QuoteID);
+            }
+        }
+
         /// <summary>Takes the next quote of the job's list; false when the list is empty or the thread is stopping.</summary>
         protected bool NextQuote(out Guid QuoteID)
         {

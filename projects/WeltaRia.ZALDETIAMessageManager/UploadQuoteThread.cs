@@ -51,13 +51,7 @@ namespace WeltaRia.ZALDETIAMessageManager
 
         protected override void DoWork()
         {
-            lock (m_lQuotes)
-            {
-                m_lQuotes.Clear();
-                foreach (QuoteInfo oQuote in m_oAppObject.LocalDataAccess.GetQuoteIDs())
-                    if (!IsOpenQuote(oQuote.QuoteID) && m_oAppObject.LocalDataAccess.GetQuoteDirtyBit(oQuote.QuoteID) == LocalQuoteDirtyBit.Changed)
-                        m_lQuotes.Add(oQuote.QuoteID);
-            }
+            ListLocalQuotes(m_oAppObject.LocalDataAccess, gQuote => !IsOpenQuote(gQuote) && m_oAppObject.LocalDataAccess.GetQuoteDirtyBit(gQuote) == LocalQuoteDirtyBit.Changed);
             if (m_lQuotes.Count > 0 && ContactSyncObject != null)
                 ContactSyncObject.PerformContactSync();
             Guid gQuoteID;

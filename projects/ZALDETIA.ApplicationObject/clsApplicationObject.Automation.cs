@@ -24,11 +24,17 @@ namespace ZALDETIA.ApplicationObject
         /// <summary>The local database the configuration names (SQLite or Access, by its header) as the local data access and the data access, for the user given; the user takes this machine's ID.</summary>
         public void CreateLocalDataAccess(Guid UserID)
         {
-            string sDatabase = AppConfig.LocalBrabeRenDatabase;
-            BrandDatabaseType eDatabaseType = ZALDETIA.LocalDataAccess.DBFactory.GetDataProviderType(sDatabase) == DataProviderType.SQLite ? BrandDatabaseType.SqlLite : BrandDatabaseType.Access;
-            LocalDataAccess = new ZALDETIA.LocalDataAccess.clsDataAccess(eDatabaseType, sDatabase, AppPath, UserID, AppConfig, new ZALDETIA.LocalDataAccess.CacheOptions());
+            LocalDataAccess = NewLocalDataAccess(UserID);
             DataAccess = LocalDataAccess;
             FillUserMachineID();
+        }
+
+        /// <summary>A new data access on the local database the configuration names (SQLite or Access, by its header), for the user given.</summary>
+        private ZALDETIA.LocalDataAccess.clsDataAccess NewLocalDataAccess(Guid UserID)
+        {
+            string sDatabase = AppConfig.LocalBrabeRenDatabase;
+            BrandDatabaseType eDatabaseType = ZALDETIA.LocalDataAccess.DBFactory.GetDataProviderType(sDatabase) == DataProviderType.SQLite ? BrandDatabaseType.SqlLite : BrandDatabaseType.Access;
+            return new ZALDETIA.LocalDataAccess.clsDataAccess(eDatabaseType, sDatabase, AppPath, UserID, AppConfig, new ZALDETIA.LocalDataAccess.CacheOptions());
         }
 
         /// <summary>
