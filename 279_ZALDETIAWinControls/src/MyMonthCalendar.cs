@@ -103,6 +103,7 @@ namespace ZALDETIA.WinControls
                 cell.IconMouseDown += onIconMouseDown;
                 cell.DragEnter += onCellDragEnter;
                 cell.CellDragDrop += onCellDragDrop;
+                cell.CellShiftDoubleClick += new ShiftMouseEventHandler(OnCellShiftDoubleClicked);
 
                 days.Add(cell);
                 this.Controls.Add(cell);
@@ -191,6 +192,7 @@ namespace ZALDETIA.WinControls
             {
                 SetCellLocation(daysRect);
                 SetCellDateTime();
+                LoadCalendarDays();
                 isInit = false;
                 this.Invalidate(bodyRect);
             }
@@ -652,6 +654,134 @@ namespace ZALDETIA.WinControls
 			}
 		}
 
+		#endregion
+
+		#region work calendar days (the members 295's MonthCalendarControl calls, from 295's version of this class)
+		public event ShiftMouseEventHandler DateShiftDoubleClicked;
+		public event ZALDETIA.WinControls.Utils.CellDragEventHandler CellDragDrop2;
+		private Data.ICalendarDataAccess dataAccess;
+		private Data.Branch currentBranch;
+		private ImageList icons;
+
+		protected void OnCellShiftDoubleClicked( Cell sender , Shift shift , EventArgs e)
+		{
+			if( DateShiftDoubleClicked != null )
+				DateShiftDoubleClicked( sender , shift , e );
+		}
+		public void Initialize( Data.ICalendarDataAccess da ) { dataAccess = da; }
+		public void InitializeCalendarStyle( CellFormat format )
+		{
+			CalendarStyle = format;
+			this.Invalidate( true );
+		}
+		public void SetIconImages( ImageList icons ) { this.icons = icons; }
+		public void SetCurrentBranch( Data.Branch branch ) { currentBranch = branch; }
+		public void SetCurrentDate( DateTime date ) { currentMonth = date; }
+		public void RefreshCalendar()
+		{
+			SetCellDateTime();
+			LoadCalendarDays();
+			this.Invalidate( true );
+		}
+		/// <summary>
+		/// Each day shows the branch's stored day; without one (or without a branch) a new day of
+		/// the weekday's preset type, else Saturday and Sunday are weekend days. Holiday, notes and
+		/// shift icons are images 0, 1 and 2 of the icon list, as the IconTypes order.
+		/// </summary>
+		private void LoadCalendarDays()
+		{
+			if( dataAccess == null )
+				return;
+			for( int i = 0 ; i < days.Count ; i++ )
+			{
+				DateTime date = days[i].CellDate;
+				Data.CalendarDay day = currentBranch == null ? null : dataAccess.GetWorkCalendarDay( currentBranch.ID , date , true );
+				if( day == null )
+				{
+					Data.CalendarDay preset = dataAccess.GetPresetDayOfWeek( (int)date.DayOfWeek );
+					day = new Data.CalendarDay();
+					if( preset != null )
+						day.Type = preset.Type;
+					else if( date.DayOfWeek == DayOfWeek.Saturday || date.DayOfWeek == DayOfWeek.Sunday )
+						day.Type = Data.CalendarDayType.Weekend;
+					day.Day = date.Day;
+					day.Month = date.Month;
+					day.Year = date.Year;
+					if( currentBranch != null )
+						day.BranchID = currentBranch.ID;
+				}
+				days[i].CellType = day.Type;
+				days[i].Notes = day.Notes == null ? "" : day.Notes;
+				days[i].Text = day.Description == null ? "" : day.Description;
+				days[i].CalendarDayObject = day;
+				days[i].Shifts = day.Shifts;
+				if( day.Type == Data.CalendarDayType.Holiday )
+					AddIcon( days[i] , Data.IconTypes.Holiday );
+				if( days[i].Notes.Trim() != "" )
+					AddIcon( days[i] , Data.IconTypes.Notes );
+				if( day.Shifts != null && day.Shifts.Count > 0 )
+					AddIcon( days[i] , Data.IconTypes.HasShift );
+			}
+		}
+		private void AddIcon( Cell cell , Data.IconTypes type )
+		{
+			if( !cell.Images.ContainsKey( type.ToString() ) )
+			{
+				cell.Images.Add( type.ToString() , icons.Images[(int)type] );
+				cell.Invalidate( true );
+			}
+		}
+		public void AddIconToSelectedCells( Data.IconTypes type )
+		{
+			for( int i = 0 ; i < selectedCells.Count ; i++ )
+				AddIcon( selectedCells[i] , type );
+		}
+		public void RemoveIconFromSelectedCells( Data.IconTypes type )
+		{
+			for( int i = 0 ; i < selectedCells.Count ; i++ )
+			{
+				selectedCells[i].Images.Remove( type.ToString() );
+				selectedCells[i].Invalidate( true );
+			}
+		}
+		/// <summary>
+		/// Each selected day is saved with the new type, and the holiday icon follows the type.
+		/// </summary>
+		public void UpdateCalendarDayTypeOnSelectedCells( Data.CalendarDayType type )
+		{
+			for( int i = 0 ; i < selectedCells.Count ; i++ )
+			{
+				selectedCells[i].CalendarDayObject.Type = type;
+				dataAccess.SaveWorkCalendarDay( selectedCells[i].CalendarDayObject );
+				selectedCells[i].CellType = type;
+				if( type == Data.CalendarDayType.Holiday )
+					AddIcon( selectedCells[i] , Data.IconTypes.Holiday );
+				else
+					selectedCells[i].Images.Remove( Data.IconTypes.Holiday.ToString() );
+				selectedCells[i].Invalidate( true );
+			}
+		}
+		public Cell GetFirstSelectedCell()
+		{
+			return selectedCells.Count == 0 ? null : selectedCells[0];
+		}
+		/// <summary>
+		/// The note is saved with the first selected day; an empty note takes the notes icon away.
+		/// </summary>
+		public void UpdateNotesOnFirstSelectedCell( string note )
+		{
+			Cell cell = GetFirstSelectedCell();
+			if( cell == null )
+				return;
+			cell.Notes = note;
+			if( note == "" )
+				cell.Images.Remove( Data.IconTypes.Notes.ToString() );
+			else
+				AddIcon( cell , Data.IconTypes.Notes );
+			cell.CalendarDayObject.Notes = note;
+			dataAccess.SaveWorkCalendarDay( cell.CalendarDayObject );
+			cell.Invalidate( true );
+		}
 		#endregion
 	}
 }

@@ -5,6 +5,7 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using TormeVex;
 using ZALDETIA.WinControls.Data;
+using ZALDETIA.WinControls.Component;
 #endregion
 
 namespace ZALDETIA.WinControls

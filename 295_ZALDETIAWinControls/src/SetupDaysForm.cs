@@ -802,7 +802,7 @@ namespace ZALDETIA.WinControls
             int week = (int)day.Week;
 
             // Last
-            if (week == (int)Week.Last)
+            if (week == (int)FloatingOfMonth.Last)
             {
                 // One month forward from the first, then one day back, gives the month's last day;
                 // the loop then walks back at most six days. Example: the last Monday of May 2024

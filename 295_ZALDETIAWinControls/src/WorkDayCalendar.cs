@@ -920,13 +920,13 @@ namespace ZALDETIA.WinControls
 			ApplyShifts(treeCompany.SelectedNode);
 		}
 
-		private void onDateShiftClicked(ZALDETIA.WinControls.Component.Cell sender, Data.Shift shift, EventArgs e)
+		private void onDateShiftClicked(ZALDETIA.WinControls.Component.Cell sender, Component.Shift shift, EventArgs e)
 		{
 			if(DateShiftClicked != null)
 				DateShiftClicked(sender, shift, e);
 		}
 
-		private void onDateShiftDoubleClicked(ZALDETIA.WinControls.Component.Cell sender, Data.Shift shift, EventArgs e)
+		private void onDateShiftDoubleClicked(ZALDETIA.WinControls.Component.Cell sender, Component.Shift shift, EventArgs e)
 		{
 			if(DateShiftDoubleClicked != null)
 				DateShiftDoubleClicked(sender, shift, e);

@@ -14,5 +14,11 @@ namespace ZALDETIA.WinControls.Data
 		public string Description;
 		public string Notes;
 		public ShiftCollection Shifts = new ShiftCollection();
+
+		// A copy of the day (SetupDaysForm gives a preset holiday's copy a year); the shift list is shared.
+		public CalendarDay CloneMe()
+		{
+			return (CalendarDay)MemberwiseClone();
+		}
 	}
 }
