@@ -11,6 +11,7 @@ using ZALDETIA.View;
 
 namespace ZALDETIA.SchedulerNET.Modeling
 {
+    using Shift = ZALDETIA.WinControls.Component.Shift;
     public class ModelCalenderControl : System.Windows.Forms.UserControl
     {
         bool bLoading = false;
@@ -621,9 +622,9 @@ namespace ZALDETIA.SchedulerNET.Modeling
             WorkstationList ScheduledWC = m_oModelDataAccess.GetScheduledWorkCentersForSchedule(data.ScheduleID, data.StartDate, si.ShiftID);
             WorkstationList WIPWC = m_oModelDataAccess.GetWIPWorkCentersForSchedule(data.ScheduleID, si.ShiftID);
 
-            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, SelectedWC, CapacityType.SelectedCapacity);
-            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, ScheduledWC, CapacityType.ScheduleCapacity);
-            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, WIPWC, CapacityType.WIPCapacity);
+            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, SelectedWC, CapacityType.Selected);
+            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, ScheduledWC, CapacityType.Scheduled);
+            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, WIPWC, CapacityType.WIP);
             data.WorkCenterDataList = AddAssemblies(data.WorkCenterDataList, data.ScheduleID, lstIds, si.ShiftID, data.StartDate);
             data.WorkCenterDataList.Sort();
         }
@@ -638,8 +639,8 @@ namespace ZALDETIA.SchedulerNET.Modeling
             WorkstationList ScheduledWC = m_oModelDataAccess.GetScheduledWorkCentersForShiftInstance(data.StartDate, ShiftID);
             WorkstationList WIPWC = m_oModelDataAccess.GetWIPWorkCentersForShiftInstance(data.StartDate, ShiftID);
 
-            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, ScheduledWC, CapacityType.ScheduleCapacity);
-            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, WIPWC, CapacityType.WIPCapacity);
+            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, ScheduledWC, CapacityType.Scheduled);
+            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, WIPWC, CapacityType.WIP);
             data.WorkCenterDataList.Sort();
         }
 
@@ -752,13 +753,13 @@ namespace ZALDETIA.SchedulerNET.Modeling
                     {
                         switch (type)
                         {
-                            case CapacityType.ScheduleCapacity:
+                            case CapacityType.Scheduled:
                                 wc.ScheduledCapacity = ws.CapacityUsed;
                                 break;
-                            case CapacityType.SelectedCapacity:
+                            case CapacityType.Selected:
                                 wc.SelectedCapacity = ws.CapacityUsed;
                                 break;
-                            case CapacityType.WIPCapacity:
+                            case CapacityType.WIP:
                                 wc.WIPCapacity = ws.CapacityUsed;
                                 break;
                         }
@@ -773,13 +774,13 @@ namespace ZALDETIA.SchedulerNET.Modeling
                     wc.MaxCapacity = ws.MaxCapacity;
                     switch (type)
                     {
-                        case CapacityType.ScheduleCapacity:
+                        case CapacityType.Scheduled:
                             wc.ScheduledCapacity = ws.CapacityUsed;
                             break;
-                        case CapacityType.SelectedCapacity:
+                        case CapacityType.Selected:
                             wc.SelectedCapacity = ws.CapacityUsed;
                             break;
-                        case CapacityType.WIPCapacity:
+                        case CapacityType.WIP:
                             wc.WIPCapacity = ws.CapacityUsed;
                             break;
                     }

@@ -13,7 +13,7 @@ namespace ZALDETIA.WinControls.Tests
 	public class CalendarTests
 	{
 		// The cells raise their mouse and key events from Control's protected handlers.
-		static void Raise(Control c, string handler, EventArgs e)
+		internal static void Raise(Control c, string handler, EventArgs e)
 		{
 			typeof(Control).GetMethod(handler, BindingFlags.Instance | BindingFlags.NonPublic, null, new[] { e.GetType() }, null)
 				.Invoke(c, new object[] { e });

@@ -28,7 +28,7 @@ namespace ZALDETIA.WinControls.Component
 		private bool mouseover;
 		private int cellIndex;
 		private CalendarDay m_oCalendarDay;
-		private ShiftCollection m_oShifts;
+		private ShiftCollection m_oShifts = new ShiftCollection();
 		private DateTime cellDate;
 		private CalendarDayType cellType;
 		private System.Windows.Forms.RichTextBox richText;

@@ -20,6 +20,8 @@ namespace TormeVex.Scheduling
         public double MaxCapacity { get; set; }
 
         public double CapacityUsed { get; set; }
+        /// <summary>The unit the workstation's capacity is counted in, as shown beside it.</summary>
+        public string CapacityLabel { get; set; }
 
         public int MasterScheduleID { get; set; }
     }
