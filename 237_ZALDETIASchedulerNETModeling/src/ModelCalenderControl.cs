@@ -622,9 +622,9 @@ namespace ZALDETIA.SchedulerNET.Modeling
             WorkstationList ScheduledWC = m_oModelDataAccess.GetScheduledWorkCentersForSchedule(data.ScheduleID, data.StartDate, si.ShiftID);
             WorkstationList WIPWC = m_oModelDataAccess.GetWIPWorkCentersForSchedule(data.ScheduleID, si.ShiftID);
 
-            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, SelectedWC, CapacityType.Selected);
-            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, ScheduledWC, CapacityType.Scheduled);
-            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, WIPWC, CapacityType.WIP);
+            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, SelectedWC, CapacityType.SelectedCapacity);
+            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, ScheduledWC, CapacityType.ScheduleCapacity);
+            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, WIPWC, CapacityType.WIPCapacity);
             data.WorkCenterDataList = AddAssemblies(data.WorkCenterDataList, data.ScheduleID, lstIds, si.ShiftID, data.StartDate);
             data.WorkCenterDataList.Sort();
         }
@@ -639,8 +639,8 @@ namespace ZALDETIA.SchedulerNET.Modeling
             WorkstationList ScheduledWC = m_oModelDataAccess.GetScheduledWorkCentersForShiftInstance(data.StartDate, ShiftID);
             WorkstationList WIPWC = m_oModelDataAccess.GetWIPWorkCentersForShiftInstance(data.StartDate, ShiftID);
 
-            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, ScheduledWC, CapacityType.Scheduled);
-            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, WIPWC, CapacityType.WIP);
+            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, ScheduledWC, CapacityType.ScheduleCapacity);
+            data.WorkCenterDataList = MergeData(data.WorkCenterDataList, WIPWC, CapacityType.WIPCapacity);
             data.WorkCenterDataList.Sort();
         }
 
@@ -753,13 +753,13 @@ namespace ZALDETIA.SchedulerNET.Modeling
                     {
                         switch (type)
                         {
-                            case CapacityType.Scheduled:
+                            case CapacityType.ScheduleCapacity:
                                 wc.ScheduledCapacity = ws.CapacityUsed;
                                 break;
-                            case CapacityType.Selected:
+                            case CapacityType.SelectedCapacity:
                                 wc.SelectedCapacity = ws.CapacityUsed;
                                 break;
-                            case CapacityType.WIP:
+                            case CapacityType.WIPCapacity:
                                 wc.WIPCapacity = ws.CapacityUsed;
                                 break;
                         }
@@ -774,13 +774,13 @@ namespace ZALDETIA.SchedulerNET.Modeling
                     wc.MaxCapacity = ws.MaxCapacity;
                     switch (type)
                     {
-                        case CapacityType.Scheduled:
+                        case CapacityType.ScheduleCapacity:
                             wc.ScheduledCapacity = ws.CapacityUsed;
                             break;
-                        case CapacityType.Selected:
+                        case CapacityType.SelectedCapacity:
                             wc.SelectedCapacity = ws.CapacityUsed;
                             break;
-                        case CapacityType.WIP:
+                        case CapacityType.WIPCapacity:
                             wc.WIPCapacity = ws.CapacityUsed;
                             break;
                     }

@@ -49,9 +49,9 @@ namespace ZALDETIA.SchedulerNET.Modeling
 {
     public enum CapacityType
     {
-        Scheduled = 0,
-        Selected = 1,
-        WIP = 2
+        ScheduleCapacity = 0,
+        SelectedCapacity = 1,
+        WIPCapacity = 2
     }
 }
 namespace ZALDETIA.SchedulerNET.ToUser
