@@ -13,7 +13,7 @@ namespace ZALDETIA.UserManagement
 {
     using RemoteDataAccessSQL = ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQL;
 
-    public class UserManagementDataAccessGeneral
+    public class UserManagementDataAccessGeneral : IUserManagementDataAccess
     {
         private Guid m_CurrentUserID;
         private string m_sDBConnection;

@@ -6,14 +6,10 @@ using System.Windows.Forms;
 
 using ZALDETIA.AdministrativeUI.AdministrativeUIresources;
 using ZALDETIA.AdministrativeUI.CustomUI;
-using ZALDETIA.AdministrativeUI.DataModels;
-using ZALDETIA.AdministrativeUI.Views;
 using TormeVex;
-using TormeVex.ClientIntegration;
 using TormeVex.NameValue;
 using TormeVex.Preferences;
 using TormeVex.Quotation;
-using ZALDETIA.ConfigSys;
 using ZALDETIA.CustomUIFramework;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.IDataAccess;

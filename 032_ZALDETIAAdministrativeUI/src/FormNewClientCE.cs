@@ -7,8 +7,6 @@ using CustomUIFramework = ZALDETIA.CustomUIFramework;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationConfiguration;
 using WeltaRia.WebCommon;
-using WeltaRia.WebCommon.ProxyConnections.RemoteWeb.ServerWebDataAccess;
-using CommonFunctions;
 using TormeVex.Brands;
 using TormeVex;
 

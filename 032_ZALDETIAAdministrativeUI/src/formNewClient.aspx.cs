@@ -9,18 +9,11 @@ using System.Data.SqlTypes;
 using System.Drawing;
 
 using ZALDETIA.AdministrativeUI.AdministrativeUIresources;
-using ZALDETIA.Calendar.Fulfillment;
-using ZALDETIA.Calendar.Invoicing;
-using ZALDETIA.Calendar.Library;
 using TormeVex;
 using TormeVex.Preferences;
 using TormeVex.Quotation;
-using ZALDETIA.ErrorLogging;
 using ZALDETIA.LocalDataAccess;
 using ZALDETIA.UserManagement;
-using ZALDETIA.UserManagement.GeneralConstants;
-using UserManagementDatabaseAccess;
-using HelperClasses;
 using WeltaRia.WebCommon;
 
 

@@ -7,14 +7,11 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.User;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.WebServicesCommon;
 using System.Linq;
-using MindFusion.Common;
 using TormeVex;
 using TormeVex.Brands;
 using TormeVex.Quotation;
 using System.Linq.Expressions;
-using AFileUtilities = ZALDETIA.FileUtilities.FileUtilities;
 using System.Security.Permissions;
 using System.Windows.Interop;
 using System.Windows.Media;
@@ -803,7 +800,7 @@ namespace ZALDETIA.AdministrativeUI
             // shown in full, just read-only. New clients never take a lock. On failure,
             // _lockObtained becomes false, submit is disabled and the message names the holder and
             // the lock time.
-            if (!m_IsNewClient && !m_RDA.GetClientLock(Client.ClientID, m_User.UserID, ref activeUserID, ref lockTimeStamp))
+            if (!m_IsNewClient && !m_RDA.GetClientLock(Client.ClientID, m_User.UserID, out activeUserID, out lockTimeStamp))
             {
                 _lockObtained = false;
                 btn_Submit.Enabled = false;

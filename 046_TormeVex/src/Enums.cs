@@ -607,6 +607,8 @@ namespace TormeVex
         Window = WindowAndDoor,
         Genesis2ConfigPaneWindowAndDoor = WindowAndDoor,
         Services = ServiceOrder,
+        // 032's client form reads the quoting preferences from the main (window and door) configurator.
+        Quoting = WindowAndDoor,
     }
 
     public enum ContactShippingRequiredField
@@ -947,7 +949,7 @@ namespace TormeVex
         Unknown,
     };
 
-    public enum FaxEmailMethods { Fax = 0, Email = 1, Print = 2, EDI = 3 };
+    public enum FaxEmailMethods { Fax = 0, Email = 1, Print = 2, EDI = 3, HTML_Email = 4, IntegrationAssembly = 5 };
 
     public enum FaxNumberForFaxFormType
     {
@@ -1021,6 +1023,8 @@ namespace TormeVex
     {
         None = 0,
         Appointment = 1,
+        Delivered = 2,
+        InstalledOnDate = 3,
     }
     
     public enum HeldItemStatuses

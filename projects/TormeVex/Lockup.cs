@@ -2,5 +2,6 @@ namespace TormeVex
 {
     public enum Lockup
     {
+        None = 0,
     }
 }

@@ -33,4 +33,38 @@ namespace ZALDETIA.AdministrativeUI.CustomUI
     }
 
     public class ValidateAndUpdateClientShippingDataEvent : CustomUIEvent<ValidateAndUpdateClientShippingDataEventArgs> { }
+    /// <summary>What the client form hands its custom tab's region (032's LoadCustomTab); the region may name the tab.</summary>
+    public class CustomClientParameters
+    {
+        public CustomClientParameters(ZALDETIA.ApplicationObject.clsApplicationObject AppObject)
+        {
+            this.AppObject = AppObject;
+        }
+
+        public ZALDETIA.ApplicationObject.clsApplicationObject AppObject { get; private set; }
+        public string TabPageDisplayName { get; set; }
+    }
+
+    /// <summary>The client shown; the region fills its fields for it.</summary>
+    public class InitialClientCustomRegionEventArgs
+    {
+        public System.Guid ClientID { get; set; }
+    }
+
+    public class InitialClientCustomRegionEvent : CustomUIEvent<InitialClientCustomRegionEventArgs> { }
+
+    /// <summary>The client is about to be saved; a subscriber stops the save by clearing ContinueSave.</summary>
+    public class ValidateClientDataEventArgs
+    {
+        public bool ContinueSave { get; set; }
+    }
+
+    public class ValidateClientDataEvent : CustomUIEvent<ValidateClientDataEventArgs> { }
+
+    /// <summary>The client is being saved; the region saves its own fields.</summary>
+    public class UpdateClientDataEventArgs
+    {
+    }
+
+    public class UpdateClientDataEvent : CustomUIEvent<UpdateClientDataEventArgs> { }
 }

@@ -101,6 +101,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "UseWindowStoreFunctionality": UseWindowStoreFunctionality = bValue; break;
                 case "CanAssignSameGroupSecurityLevel": CanAssignSameGroupSecurityLevel = bValue; break;
                 case "GrossMarginRoundingPrecision": if (bIsInt) GrossMarginRoundingPrecision = iValue; break;
+                default: ProcessNewClientSetting(Name, sValue, bValue); break;
             }
         }
     }

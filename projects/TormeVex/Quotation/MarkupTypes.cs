@@ -8,5 +8,6 @@ namespace TormeVex.Quotation
         StandardCost,
         None,
         Customer,
+        Discount,
     }
 }

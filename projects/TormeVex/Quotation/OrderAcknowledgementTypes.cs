@@ -3,6 +3,8 @@ namespace TormeVex.Quotation
     public enum OrderAcknowledgementTypes
     {
         None,
+        EDI,
+        OA_INTEGRATION_ASSEMBLY,
 
     }
 }

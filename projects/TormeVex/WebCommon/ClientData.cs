@@ -16,7 +16,7 @@ namespace WeltaRia.WebCommon
         public double CreditBalance { get; set; }
 
         public string CreditCardNumber { get; set; }
-        public string Installation { get; set; }
+        public bool Installation { get; set; }
 
         public int InvoiceMethod { get; set; }
         public int OrderAckType { get; set; }

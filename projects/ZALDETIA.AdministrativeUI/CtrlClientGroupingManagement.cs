@@ -1,0 +1,11 @@
+namespace ZALDETIA.AdministrativeUI
+{
+    /// <summary>Written from its callers (in no part): the client groupings' management, by what 032's client form names of it: what its edit form is opened for.</summary>
+    public class CtrlClientGroupingManagement : System.Windows.Forms.UserControl
+    {
+        public enum FormActions
+        {
+            Edit,
+        }
+    }
+}
