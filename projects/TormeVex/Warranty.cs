@@ -11,6 +11,8 @@ namespace TormeVex
         }
 
         public Guid ID { get; set; }
+        /// <summary>The warranty's number, as a client's warranties (ClientData.WarrantyIDs) name it (032's client form).</summary>
+        public int WarrantyID { get; set; }
         public string Name { get; set; }
         public string Code { get; set; }
 

@@ -6,36 +6,41 @@ using ZALDETIA.ApplicationObject;
 namespace ZALDETIA.GeneralUI
 {
     /// <summary>
-    /// Written from its callers (in no part): the warranties a client has (032's client form). The client record keeps
-    /// warranty numbers while the server's warranty list carries Guid IDs, so the list only shows the warranties and the
-    /// numbers the client was loaded with are handed back unchanged.
+    /// Written from its callers (in no part): the warranties a client has, checked in the list of all warranties (032's
+    /// client form), by their numbers.
     /// </summary>
     public class WarrantyAssociations : UserControl
     {
-        private readonly ListBox lstWarranties = new ListBox { Dock = DockStyle.Fill, DisplayMember = "Name" };
-        private List<int> m_lWarrantyIDs = new List<int>();
+        private readonly CheckedListBox clbWarranties = new CheckedListBox { Dock = DockStyle.Fill, CheckOnClick = true, DisplayMember = "Name" };
 
         public WarrantyAssociations()
         {
-            Controls.Add(lstWarranties);
+            Controls.Add(clbWarranties);
         }
 
         public void Initialize(clsApplicationObject AppObject, List<int> WarrantyIDs, WarrantyList Warranties)
         {
-            m_lWarrantyIDs = WarrantyIDs ?? new List<int>();
-            lstWarranties.Items.Clear();
+            clbWarranties.Items.Clear();
             if (Warranties != null)
             {
                 foreach (Warranty warranty in Warranties)
                 {
-                    lstWarranties.Items.Add(warranty);
+                    clbWarranties.Items.Add(warranty, WarrantyIDs != null && WarrantyIDs.Contains(warranty.WarrantyID));
                 }
             }
         }
 
         public List<int> AssociatedWarranties
         {
-            get { return m_lWarrantyIDs; }
+            get
+            {
+                List<int> ids = new List<int>();
+                foreach (Warranty warranty in clbWarranties.CheckedItems)
+                {
+                    ids.Add(warranty.WarrantyID);
+                }
+                return ids;
+            }
         }
     }
 }
