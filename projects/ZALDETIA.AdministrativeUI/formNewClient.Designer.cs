@@ -638,7 +638,7 @@ namespace ZALDETIA.AdministrativeUI
             this.lblInvoiceEDIAssembly.Size = new Size(150, 20);
             this.butPriceBooks.Name = "butPriceBooks";
             this.butPriceBooks.Text = "Price books...";
-            this.butPriceBooks.Location = new Point(220, 583);
+            this.butPriceBooks.Location = new Point(632, 322);
             this.butPriceBooks.Size = new Size(100, 24);
             this.lblQuoteClientMarkupSC.Name = "lblQuoteClientMarkupSC";
             this.lblQuoteClientMarkupSC.Text = "Setup charge(%)";
@@ -647,11 +647,11 @@ namespace ZALDETIA.AdministrativeUI
             this.lblQuoteClientMarkupSC.Size = new Size(150, 20);
             this.chkUseCustomerListPriceCodes.Name = "chkUseCustomerListPriceCodes";
             this.chkUseCustomerListPriceCodes.Text = "Use customer list price codes";
-            this.chkUseCustomerListPriceCodes.Location = new Point(8, 527);
+            this.chkUseCustomerListPriceCodes.Location = new Point(420, 266);
             this.chkUseCustomerListPriceCodes.Size = new Size(200, 22);
             this.butCreditCard.Name = "butCreditCard";
             this.butCreditCard.Text = "Credit card...";
-            this.butCreditCard.Location = new Point(114, 583);
+            this.butCreditCard.Location = new Point(526, 322);
             this.butCreditCard.Size = new Size(100, 24);
             this.gbClientTaxes.Name = "gbClientTaxes";
             this.gbClientTaxes.Text = "Taxes";
@@ -783,7 +783,7 @@ namespace ZALDETIA.AdministrativeUI
             this.lblCreditLimit.Size = new Size(150, 20);
             this.butPayTerms.Name = "butPayTerms";
             this.butPayTerms.Text = "Pay terms...";
-            this.butPayTerms.Location = new Point(8, 583);
+            this.butPayTerms.Location = new Point(420, 322);
             this.butPayTerms.Size = new Size(100, 24);
             this.chkHasCreditLimit.Name = "chkHasCreditLimit";
             this.chkHasCreditLimit.Text = "Has credit limit";
@@ -971,11 +971,11 @@ namespace ZALDETIA.AdministrativeUI
             this.ctlClientRelationships.Size = new Size(460, 80);
             this.chkAutoSendInvoice.Name = "chkAutoSendInvoice";
             this.chkAutoSendInvoice.Text = "Auto send invoice";
-            this.chkAutoSendInvoice.Location = new Point(214, 555);
+            this.chkAutoSendInvoice.Location = new Point(626, 294);
             this.chkAutoSendInvoice.Size = new Size(200, 22);
             this.chkAutoInvoice.Name = "chkAutoInvoice";
             this.chkAutoInvoice.Text = "Auto invoice";
-            this.chkAutoInvoice.Location = new Point(8, 555);
+            this.chkAutoInvoice.Location = new Point(420, 294);
             this.chkAutoInvoice.Size = new Size(200, 22);
             this.tabPKVendors.Name = "tabPKVendors";
             this.tabPKVendors.Text = "PK Vendors";
