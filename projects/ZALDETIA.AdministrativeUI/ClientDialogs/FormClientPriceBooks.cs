@@ -48,7 +48,7 @@ namespace ZALDETIA.AdministrativeUI
                     comboDefault.Items.Add(listPriceBooks.Items[i]);
                 }
             }
-            comboDefault.SelectedItem = comboDefault.Items.Contains(selected) ? selected : null;
+            comboDefault.SelectedItem = selected != null && comboDefault.Items.Contains(selected) ? selected : null;
         }
 
         private void butOK_Click(object sender, EventArgs e)
