@@ -504,6 +504,10 @@ namespace ZALDETIA.SchedulerNET
         ContainerAndMaterialInternal = InternalContainer,
         ContainerAndMaterialExternal = ExternalContainer,
         MultipleInventoryAdjustments = InventoryAdjustment,
+        // 082's container list names its label and report types so.
+        ManageContainerStickers = ContainerLabel,
+        InternalContainerReport = InternalContainer,
+        ExternalContainerReport = ExternalContainer,
     }
 
     /// <summary>

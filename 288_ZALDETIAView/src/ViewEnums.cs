@@ -236,6 +236,7 @@ namespace ZALDETIA.View
         Both = 2,
         ScheduleView,
         Orders,
+        User,
     }
 
     /// <summary>
@@ -359,7 +360,9 @@ namespace ZALDETIA.View
         Hidden,
         XmlData,
         ExtraData,
-        PurchasedPart
+        PurchasedPart,
+        // 082's container list reads its container fields (set as Container) under this name.
+        TextField = Container,
     }
 
     /// <summary>

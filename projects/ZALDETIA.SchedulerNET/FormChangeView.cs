@@ -24,6 +24,11 @@ namespace ZALDETIA.SchedulerNET
             CancelButton = btnCancel;
         }
 
+        /// <summary>The views of a view type (082's container list).</summary>
+        public FormChangeView(ArrayList Views, ViewTypes ViewType) : this(Views)
+        {
+        }
+
         /// <summary>The view chosen; set, it selects the listed view of the same name.</summary>
         public IView SelectedView
         {

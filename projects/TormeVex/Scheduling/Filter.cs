@@ -8,7 +8,12 @@ namespace TormeVex.Scheduling
         oSONumber = 0,
         oShipmentNumber = 1,
         oScheduledDatesSalesOrderSchedule = 2,
-        oCustomer = 3
+        oCustomer = 3,
+        // 082's container list.
+        ContainerCode,
+        ContainerType,
+        ContainerBranch,
+        ContainerIsActive
     }
 
     /// <summary>One search filter of an order search: its kind and value.</summary>

@@ -148,7 +148,7 @@ namespace ZALDETIA.ItemMasterControl
             else
             {
                 string sAssemblyPath = (typeof(FormMasterContainer)).Assembly.Location;
-                m_sPreferenceFile = sAssemblyPath.Substring(0, sAssemblyPath.LastIndexOf("\\")) + "\\" + FormMasterContainer.PREFERENCE_FILE_NAME;
+                m_sPreferenceFile = sAssemblyPath.Substring(0, sAssemblyPath.LastIndexOf(Path.DirectorySeparatorChar)) + Path.DirectorySeparatorChar + FormMasterContainer.PREFERENCE_FILE_NAME;
             }
 
             // LoadPreferences must run before InitializeSorterObjects, because it sets m_oView,
@@ -1010,7 +1010,7 @@ namespace ZALDETIA.ItemMasterControl
                                                                     null, null, null,
                                                                     null, null, null, m_oDataAccess.User.UserID, null,
                                                                     InventoryTransactionDocType.Others,
-                                                                    TransactionSources.Scheduler, null, null, null);
+                                                                    TransactionSources.Scheduler, null);
                     }
                     bSuccess = m_oDataAccess.DeleteContainer(((ContainerViewTag)lstContainer.SelectedItems[i].Tag).ID);
                 }
@@ -1805,9 +1805,9 @@ namespace ZALDETIA.ItemMasterControl
 
 
                 string sAssemblyPath = (typeof(FormMasterContainer)).Assembly.Location;
-                sAssemblyPath = sAssemblyPath.Substring(0, sAssemblyPath.LastIndexOf("\\"));
+                sAssemblyPath = sAssemblyPath.Substring(0, sAssemblyPath.LastIndexOf(Path.DirectorySeparatorChar));
 
-                string sTempFileName = sAssemblyPath + "\\" + System.Guid.NewGuid().ToString() + ".xml";
+                string sTempFileName = sAssemblyPath + Path.DirectorySeparatorChar + System.Guid.NewGuid().ToString() + ".xml";
 
                 //write the xml to a temp doc
                 using (StreamWriter sw = new StreamWriter(sTempFileName, false))
@@ -1978,8 +1978,8 @@ namespace ZALDETIA.ItemMasterControl
 
 
                 string sAssemblyPath = (typeof(FormMasterContainer)).Assembly.Location;
-                sAssemblyPath = sAssemblyPath.Substring(0, sAssemblyPath.LastIndexOf("\\"));
-                string sTempFileName = sAssemblyPath + "\\" + System.Guid.NewGuid().ToString() + ".xml";
+                sAssemblyPath = sAssemblyPath.Substring(0, sAssemblyPath.LastIndexOf(Path.DirectorySeparatorChar));
+                string sTempFileName = sAssemblyPath + Path.DirectorySeparatorChar + System.Guid.NewGuid().ToString() + ".xml";
 
                 //write the xml to a temp doc
                 using (StreamWriter sw = new StreamWriter(sTempFileName, false))
