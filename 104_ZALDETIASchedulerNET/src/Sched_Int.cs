@@ -508,6 +508,8 @@ namespace ZALDETIA.SchedulerNET
         ManageContainerStickers = ContainerLabel,
         InternalContainerReport = InternalContainer,
         ExternalContainerReport = ExternalContainer,
+        // 082's AddSchedule fetches the schedule's paperwork and cut list reports under this type.
+        PaperworkOnly,
     }
 
     /// <summary>
@@ -525,6 +527,9 @@ namespace ZALDETIA.SchedulerNET
         WorkOrder = 0,
         Assembly = 1,
         ParentAssembly = 2,
+        // 082's schedule set-up: its default type, and the type its lineal optimization box stands for.
+        Manufacturing,
+        LinealOptimization,
     }
 
     public enum SearchClientFilterType

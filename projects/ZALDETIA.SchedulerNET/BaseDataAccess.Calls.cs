@@ -117,7 +117,7 @@ namespace ZALDETIA.SchedulerNET
 
         public virtual List<PartOptimization> GetAllPartOptimization()
         {
-            return FillList<PartOptimization>(Query("GetAllPartOptimization"));
+            return PartOptimizationsOf(Query("GetAllPartOptimization"));
         }
 
         public virtual List<Instruction> GetAllPartInstructions(int PartID)

@@ -24,6 +24,11 @@ namespace ZALDETIA.SchedulerNET
             CancelButton = btnCancel;
         }
 
+        /// <summary>The views of 082's schedule machines tab.</summary>
+        public FormChangeView(System.Collections.Generic.List<IView> Views) : this(new ArrayList(Views))
+        {
+        }
+
         /// <summary>The views of a view type (082's container list).</summary>
         public FormChangeView(ArrayList Views, ViewTypes ViewType) : this(Views)
         {

@@ -64,7 +64,9 @@ namespace ZALDETIA.SchedulerNET.ToUser
         View = 1,
         Schedule = 2,
         CustomReport = 3,
-        DefaultReport = 4
+        DefaultReport = 4,
+        // 082's AddSchedule reads a master schedule's users under this name; its general tab shares them as Schedule.
+        MasterSchedule = Schedule
     }
 }
 namespace ZALDETIA.SchedulerNET

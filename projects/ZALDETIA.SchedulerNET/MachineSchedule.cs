@@ -1,0 +1,16 @@
+using TormeVex.Scheduling;
+
+namespace ZALDETIA.SchedulerNET
+{
+    /// <summary>
+    /// Written from its callers (082's AddSchedule and ScheduleMachinesControl, 012's release); in no
+    /// part: a machine as a master schedule outputs to it, with the view its file is written from and
+    /// whether the release offers it checked.
+    /// </summary>
+    public class MachineSchedule : Machine
+    {
+        public int ViewID { get; set; }
+        public string ViewName { get; set; } = string.Empty;
+        public bool ReleaseDefault { get; set; }
+    }
+}
