@@ -1826,7 +1826,7 @@ namespace ZALDETIA.ItemMasterControl
                 //get the relevant reports
                 ArrayList reports = m_oDataAccess.GetReports(SchedulerNET.SchedulerActiveReportTypes.ManageContainerStickers, oUser);
                 //create the report object
-                Reporting r = new Reporting(m_oDataAccess, sTempFileName, oUser);
+                TransactionControl.Reporting r = new TransactionControl.Reporting(m_oDataAccess, sTempFileName, oUser);
 
                 using (ReportChooser rc = new ReportChooser(reports))
                 {
@@ -2008,7 +2008,7 @@ namespace ZALDETIA.ItemMasterControl
 
 
                 //create the report object
-                Reporting r = new Reporting(m_oDataAccess, sTempFileName, oUser);
+                TransactionControl.Reporting r = new TransactionControl.Reporting(m_oDataAccess, sTempFileName, oUser);
 
                 using (ReportChooser rc = new ReportChooser(reports))
                 {
