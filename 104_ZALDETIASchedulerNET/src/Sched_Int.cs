@@ -504,6 +504,12 @@ namespace ZALDETIA.SchedulerNET
         ContainerAndMaterialInternal = InternalContainer,
         ContainerAndMaterialExternal = ExternalContainer,
         MultipleInventoryAdjustments = InventoryAdjustment,
+        // 082's container list names its label and report types so.
+        ManageContainerStickers = ContainerLabel,
+        InternalContainerReport = InternalContainer,
+        ExternalContainerReport = ExternalContainer,
+        // 082's AddSchedule fetches the schedule's paperwork and cut list reports under this type.
+        PaperworkOnly,
     }
 
     /// <summary>
@@ -521,6 +527,9 @@ namespace ZALDETIA.SchedulerNET
         WorkOrder = 0,
         Assembly = 1,
         ParentAssembly = 2,
+        // 082's schedule set-up: its default type, and the type its lineal optimization box stands for.
+        Manufacturing,
+        LinealOptimization,
     }
 
     public enum SearchClientFilterType
