@@ -1025,6 +1025,7 @@ namespace ZALDETIA.AdministrativeUI
             this.panel2.Name = "panel2";
             this.panel2.Dock = DockStyle.Fill;
             this.listCompanies.Name = "listCompanies";
+            this.listCompanies.DisplayMember = "CompanyName";
             this.listCompanies.Dock = DockStyle.Fill;
             this.panel1.Name = "panel1";
             this.panel1.Dock = DockStyle.Right;
