@@ -575,7 +575,7 @@ namespace WeltaRiaEditor
         private void mnuConformanceTemplates_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuDimensionAttributes_Click(object sender, EventArgs e) { ShowScreen(() => new PricingByGroup(AppObject, PricingType.DimensionAttribute)); }
         private void mnuDrawingParameterLookups_Click(object sender, EventArgs e) { ShowScreen(() => new FormDrawingParameterLookUps(AppObject)); }
-        private void mnuEDIIntegration_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
+        private void mnuEDIIntegration_Click(object sender, EventArgs e) { ShowScreen(() => new EDIIntegration(AppObject, Icon)); }
         private void mnuEditDiscounts_Click(object sender, EventArgs e) { ShowScreen(() => new Discounts(AppObject)); }
         private void mnuEditorSettings_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }
         private void mnuEditPresetDiscounts_Click(object sender, EventArgs e) { ScreenNotAvailable(sender); }

@@ -104,6 +104,8 @@ namespace WeltaRiaEditor.Program.Tests
             Assert.Equal(new[] { NoCatalog }, Click(form, "menuItemQuickCodes"));
             // And the preference screen its preference XML.
             Assert.Equal(new[] { NoCatalog }, Click(form, "mnuPreferences"));
+            // And the EDI integration its standards, from the integration database.
+            Assert.Equal(new[] { NoCatalog }, Click(form, "mnuEDIIntegration"));
             Assert.False(form.IsDisposed);
             form.Close();
         }

@@ -156,6 +156,27 @@ namespace WeltaRiaEditor.Screens.Tests
         }
 
         [Fact]
+        public void EDIIntegrationListsNoStandardWhenItsIntegrationDatabaseCannotBeReached()
+        {
+            Exception error = null;
+            System.Threading.ThreadExceptionEventHandler handler = (s, e) => error = e.Exception;
+            Application.ThreadException += handler;
+            try
+            {
+                using (var edi = new EDIIntegration(WeltaRiaEditor.Tests.EditorMemory.Editor(), System.Drawing.SystemIcons.Application))
+                {
+                    edi.Show();
+                    Assert.IsAssignableFrom<System.Data.Common.DbException>(error);
+                    Assert.Empty(((DataGridView)edi.Controls["ediGrid"]).Rows);
+                }
+            }
+            finally
+            {
+                Application.ThreadException -= handler;
+            }
+        }
+
+        [Fact]
         public void StatusMessageIndentsAppendsAndReplacesLines()
         {
             var list = new ListView();
