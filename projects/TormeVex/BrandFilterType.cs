@@ -8,6 +8,8 @@ namespace TormeVex
         UserAssociate,
         OEMOnly,
         OEMAndOwnerBrand,
+        /// <summary>Every brand the user may configure (106's bid sheet units step).</summary>
+        btAll,
 
     }
 }

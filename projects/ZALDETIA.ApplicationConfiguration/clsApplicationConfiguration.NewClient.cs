@@ -91,6 +91,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "UseCreditCardNameOnCard": UseCreditCardNameOnCard = bValue; break;
                 case "UseDealerClientType": UseDealerClientType = bValue; break;
                 case "UseMultipleCurrencies": UseMultipleCurrencies = bValue; break;
+                default: ProcessBidSheetSetting(Name, sValue); break;
             }
         }
     }

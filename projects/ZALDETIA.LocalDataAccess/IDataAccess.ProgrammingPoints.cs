@@ -10,6 +10,8 @@ namespace ZALDETIA.IDataAccess
     {
         DataSet GetClientShipping(Guid ClientID);
         string GetClientIntegrationID(Guid ClientID);
+        /// <summary>The client's name (106's bid sheet units step hands it to the PK library).</summary>
+        string GetClientName(Guid ClientID);
         ShippingBranch GetShippingBranch(Guid ID);
         CustomSetupChargeList GetCustomSetupCharges(bool bIncludeDeleted);
         Dictionary<string, List<ClientDiscountEffectiveDate>> GetClientDiscountEffectiveDates(Guid clientId);
