@@ -69,7 +69,6 @@ namespace ValmeVo.ViewModels
                 m_currentStep = value;
                 m_currentStep.IsCurrentStep = true;
                 OnPropertyChanged("CurrentStep");
-                CommandManager.InvalidateRequerySuggested();
             }
         }
 
