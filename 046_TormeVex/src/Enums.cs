@@ -603,6 +603,8 @@ namespace TormeVex
         DEC,
         TouchQuoteForWindowsConfigurator,
         Izon_IC,
+        // 280's components search selects it.
+        ShippedXP,
         WinDoor = WindowAndDoor,
         Window = WindowAndDoor,
         Genesis2ConfigPaneWindowAndDoor = WindowAndDoor,

@@ -237,6 +237,7 @@ namespace ZALDETIA.View
         ScheduleView,
         Orders,
         User,
+        Edit,
     }
 
     /// <summary>

@@ -13,7 +13,15 @@ namespace TormeVex.Scheduling
         ContainerCode,
         ContainerType,
         ContainerBranch,
-        ContainerIsActive
+        ContainerIsActive,
+        // 280's components search and pick list.
+        WorkOrderId,
+        Customer,
+        WOSalesOrderNumber,
+        ShipmentNumber,
+        PartNumber,
+        ShipDate,
+        Invoiced
     }
 
     /// <summary>One search filter of an order search: its kind and value.</summary>

@@ -1,0 +1,11 @@
+namespace ZALDETIA.SchedulerNET
+{
+    /// <summary>Written from its caller (280's ComponentsSearchControl: the Invoiced? filter's
+    /// Yes, No and All); in no part.</summary>
+    public enum InvoicedFilterStatus
+    {
+        All = 0,
+        Yes = 1,
+        No = 2
+    }
+}
