@@ -156,20 +156,27 @@ namespace ZALDETIA.SchedulerNET
             DataTable table = Query("GetView", "@ViewID", ViewID);
             if (table.Rows.Count == 0)
                 return null;
-            BaseView view = new BaseView();
-            view.SetDefinition(Convert.ToString(table.Rows[0]["Definition"]));
-            return view;
+            return ViewOf(table.Rows[0]);
         }
 
         public virtual ArrayList GetAllViews(ViewTypes ViewType)
         {
-            ArrayList views = new ArrayList();
-            foreach (DataRow row in Query("GetAllViews", "@ViewType", (int)ViewType).Rows)
-            {
-                BaseView view = new BaseView();
-                view.SetDefinition(Convert.ToString(row["Definition"]));
-                views.Add(view);
-            }
+            return new ArrayList(ViewsOf(Query("GetAllViews", "@ViewType", (int)ViewType)));
+        }
+
+        /// <summary>A view read from its stored definition.</summary>
+        private static BaseView ViewOf(DataRow Row)
+        {
+            BaseView view = new BaseView();
+            view.SetDefinition(Convert.ToString(Row["Definition"]));
+            return view;
+        }
+
+        private static List<IView> ViewsOf(DataTable Table)
+        {
+            List<IView> views = new List<IView>();
+            foreach (DataRow row in Table.Rows)
+                views.Add(ViewOf(row));
             return views;
         }
 

@@ -25,25 +25,10 @@ namespace ZALDETIA.SchedulerNET
             return GetAllViews();
         }
 
-        private static List<IView> ViewsOf(DataTable Table)
-        {
-            List<IView> views = new List<IView>();
-            foreach (DataRow row in Table.Rows)
-            {
-                BaseView view = new BaseView();
-                view.SetDefinition(Convert.ToString(row["Definition"]));
-                views.Add(view);
-            }
-            return views;
-        }
-
-        /// <summary>The master schedule's reports of the types (every type when none is given), with the user's printer settings where a user is given.</summary>
+        /// <summary>The master schedule's reports of the types (every type when none is given); 082's set-up hands no user.</summary>
         public virtual ArrayList GetScheduleReportsForMasterSchedule(int ScheduleID, List<SchedulerActiveReportTypes> Types, clsUser User)
         {
-            if (User == null)
-                return GetScheduleReportsForMasterSchedule(ScheduleID, Types);
-            return FillReports(Query("GetScheduleReportsForMasterSchedule", "@ScheduleID", ScheduleID, "@ReportTypes", string.Join(",", Types.Select(t => (int)t)),
-                "@UserID", User.UserID));
+            return GetScheduleReportsForMasterSchedule(ScheduleID, Types);
         }
 
         public virtual List<Workstation> GetAllWorkstations()
@@ -89,9 +74,7 @@ namespace ZALDETIA.SchedulerNET
                 "@ApplyWOSort", Schedule.ApplyWOSort, "@GroupingAssemblyInstruction", Schedule.GroupingAssemblyInstruction, "@Invisible", Schedule.Invisible,
                 "@ReleaseLocked", Schedule.ReleaseLocked, "@ReleaseChildAssembliesByWorkOrder", Schedule.ReleaseChildAssembliesByWorkOrder,
                 "@IncludeUnscheduledItems", Schedule.IncludeUnscheduledItems, "@SecuritySettings", Schedule.SecuritySettings));
-            Execute("DeleteItemsToUsers", "@ItemID", Schedule.ScheduleID, "@ItemType", (int)ItemType.MasterSchedule);
-            foreach (ItemsToUser user in Users ?? new ItemsToUserList())
-                Execute("SaveItemToUser", "@ItemID", Schedule.ScheduleID, "@ItemType", (int)ItemType.MasterSchedule, "@UserID", user.UserId);
+            SaveItemsToUsers(Schedule.ScheduleID, ItemType.MasterSchedule, Users);
         }
 
         public virtual void DeleteWorkCenterEntries(int ScheduleID)

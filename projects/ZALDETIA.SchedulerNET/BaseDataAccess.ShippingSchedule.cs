@@ -17,23 +17,14 @@ namespace ZALDETIA.SchedulerNET
             DataTable table = Query("GetViewByName", "@ViewName", ViewName);
             if (table.Rows.Count == 0)
                 return null;
-            BaseView view = new BaseView();
-            view.SetDefinition(Convert.ToString(table.Rows[0]["Definition"]));
-            return view;
+            return ViewOf(table.Rows[0]);
         }
 
         /// <summary>The views of the type that the user may use; ExcludeDataViews leaves out the views of orders' data.</summary>
         public virtual ArrayList GetAllViewsForSpecificViewTypeWithUserFiltering(ViewTypes ViewType, clsUser User, bool ExcludeDataViews)
         {
-            ArrayList views = new ArrayList();
-            foreach (DataRow row in Query("GetAllViewsForSpecificViewTypeWithUserFiltering", "@ViewType", (int)ViewType,
-                "@UserID", User == null ? (object)null : User.UserID, "@ExcludeDataViews", ExcludeDataViews).Rows)
-            {
-                BaseView view = new BaseView();
-                view.SetDefinition(Convert.ToString(row["Definition"]));
-                views.Add(view);
-            }
-            return views;
+            return new ArrayList(ViewsOf(Query("GetAllViewsForSpecificViewTypeWithUserFiltering", "@ViewType", (int)ViewType,
+                "@UserID", User == null ? (object)null : User.UserID, "@ExcludeDataViews", ExcludeDataViews)));
         }
 
         /// <summary>Target becomes a copy of Source, unless Source is missing or is Target itself.</summary>

@@ -59,6 +59,14 @@ namespace ZALDETIA.SchedulerNET
             return users;
         }
 
+        /// <summary>The item's users become the ones given (none when null).</summary>
+        private void SaveItemsToUsers(int ItemID, ItemType Type, ItemsToUserList Users)
+        {
+            Execute("DeleteItemsToUsers", "@ItemID", ItemID, "@ItemType", (int)Type);
+            foreach (ItemsToUser user in Users ?? new ItemsToUserList())
+                Execute("SaveItemToUser", "@ItemID", ItemID, "@ItemType", (int)Type, "@UserID", user.UserId);
+        }
+
         /// <summary>Saves the view (a new one gets its ID) and the users it is shared with; false when the server refuses it.</summary>
         public virtual bool SaveView(IView View, ItemsToUserList Users)
         {
@@ -68,9 +76,7 @@ namespace ZALDETIA.SchedulerNET
                 for (int pass = View.ID == 0 ? 2 : 1; pass > 0; pass--)
                     View.ID = Convert.ToInt32(Scalar("SaveView", "@ViewID", View.ID, "@Name", View.Name, "@Description", View.Description, "@ViewType", (int)View.ViewType,
                         "@DataType", (int)View.DataType, "@SecurityPermission", View.SecurityPermission, "@Definition", ((BaseView)View).GetDefinition()));
-                Execute("DeleteItemsToUsers", "@ItemID", View.ID, "@ItemType", (int)ItemType.View);
-                foreach (ItemsToUser user in Users ?? new ItemsToUserList())
-                    Execute("SaveItemToUser", "@ItemID", View.ID, "@ItemType", (int)ItemType.View, "@UserID", user.UserId);
+                SaveItemsToUsers(View.ID, ItemType.View, Users);
                 return true;
             }
             catch (SqlException ex)
