@@ -1,6 +1,5 @@
 using System;
 using System.Collections;
-using System.Data.SqlClient;
 using System.Drawing;
 using WeltaRia;
 
@@ -10,10 +9,9 @@ namespace WeltaRiaEditor
     /// Starts the configurator for the editor's window standards, as 239's frmWindowStandards calls
     /// it: 172's `WindowAndDoorConfigurator` over the catalog (remote, debug mode, the editor's user,
     /// brand, client folder and icon), whose `NewWindowStandard`/`EditWindowStandard` show the product
-    /// selection and drawing and save the standard. 239's EDIIntegration saves its EDI standards
-    /// through `NewEDIStandard`/`EditEDIStandard` into the integration database's ParadigmEDI table;
-    /// no part holds a configurator call that configures an EDI standard's product, so its WSID and
-    /// XML are only kept as handed in. In no part; written from its callers.
+    /// selection and drawing and save the standard; 239's EDIIntegration's `NewEDIStandard`/`EditEDIStandard`
+    /// go to its `NewWindowsetStandardEDI`/`EditWindowsetStandardEDI` the same way. In no part; written
+    /// from its callers.
     /// </summary>
     public class CallParadigm
     {
@@ -41,44 +39,14 @@ namespace WeltaRiaEditor
             return m_oConfigurator.EditWindowStandard(WID, Series, ProductType, Shape, BaseProductType, ProductConfig, StandardID, AllowedGuids, Name, GroupID);
         }
 
-        /// <summary>Saves the EDI standard's code, description and customer item number under ID (a new
-        /// ID when empty), adding its row or changing the one there; true when a row was written.</summary>
         public bool NewEDIStandard(ref Guid ID, string EDICode, string Description, string ConnectionString, string CustomerItemNumber)
         {
-            if (ID == Guid.Empty)
-                ID = Guid.NewGuid();
-            return SaveEDIStandard("if exists (select ID from ParadigmEDI where ID = @ID) " +
-                "update ParadigmEDI set EDICode = @EDICode, Description = @Description, CustomerItemNum = @CustomerItemNum where ID = @ID " +
-                "else insert into ParadigmEDI (ID, EDICode, Description, CustomerItemNum) values (@ID, @EDICode, @Description, @CustomerItemNum)",
-                ConnectionString, ID, EDICode, Description, CustomerItemNumber, null);
+            return m_oConfigurator.NewWindowsetStandardEDI(ref ID, EDICode, ConnectionString, Description, CustomerItemNumber);
         }
 
-        /// <summary>Saves the EDI standard's fields with its product (WSID and XML) as handed in; true when its row was there.</summary>
         public bool EditEDIStandard(Guid ID, string EDICode, string Description, string ConnectionString, int WSID, string Serialization, string CustomerItemNumber)
         {
-            return SaveEDIStandard("update ParadigmEDI set EDICode = @EDICode, Description = @Description, CustomerItemNum = @CustomerItemNum, " +
-                "WSID = @WSID, XML = @XML where ID = @ID", ConnectionString, ID, EDICode, Description, CustomerItemNumber, cmd =>
-                {
-                    cmd.Parameters.AddWithValue("@WSID", WSID);
-                    cmd.Parameters.AddWithValue("@XML", Serialization);
-                });
-        }
-
-        private static bool SaveEDIStandard(string SQL, string ConnectionString, Guid ID, string EDICode, string Description, string CustomerItemNumber, Action<SqlCommand> addParameters)
-        {
-            using (SqlConnection cn = new SqlConnection(ConnectionString))
-            {
-                cn.Open();
-                using (SqlCommand cmd = new SqlCommand(SQL, cn))
-                {
-                    cmd.Parameters.AddWithValue("@ID", ID);
-                    cmd.Parameters.AddWithValue("@EDICode", EDICode);
-                    cmd.Parameters.AddWithValue("@Description", Description);
-                    cmd.Parameters.AddWithValue("@CustomerItemNum", CustomerItemNumber);
-                    addParameters?.Invoke(cmd);
-                    return cmd.ExecuteNonQuery() > 0;
-                }
-            }
+            return m_oConfigurator.EditWindowsetStandardEDI(ID, EDICode, ConnectionString, Description, WSID, Serialization, CustomerItemNumber);
         }
     }
 }
