@@ -45,6 +45,19 @@ namespace WeltaRia.ClientApplication.CustomUI
         public bool WasSendSuccessful { get; set; }
     }
 
+    /// <summary>A custom region asks the client to make an alternate of a quote with the options; Result is whether it was made.</summary>
+    public class CreateAlternateFromCustomRegionEventArgs : EventArgs
+    {
+        public Guid OriginalQuoteID { get; set; }
+        public CreateAlternateOptions Options { get; set; }
+        public bool Result { get; set; }
+    }
+
+    /// <summary>Published by 078's suggestion on the custom UI's global events (071's OnCreateAlternateWithOptions takes its two values).</summary>
+    public class CreateAlternateFromCustomRegionEvent : CustomUIEvent<CreateAlternateFromCustomRegionEventArgs>
+    {
+    }
+
     public class CopyQuoteFromCustomRegionEvent : CustomUIEvent<CopyQuoteFromCustomRegionEventArgs>
     {
     }
