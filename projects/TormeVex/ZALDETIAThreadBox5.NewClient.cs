@@ -1,32 +1,22 @@
 using System;
-using System.Drawing;
 using System.Windows.Forms;
 
 namespace TormeVex
 {
     /// <summary>
     /// Written from its callers (in no part): the box 032's client form shows modally while a pool thread does the work
-    /// (its duplicate client check), a message over a running bar and a Cancel button. The worker runs its delegates on the
+    /// (its duplicate client check): ZALDETIAThreadBox4's message, bar and Cancel button, the bar running. The worker runs its delegates on the
     /// box through Invoke once UICreated, and not after Canceled.
     /// </summary>
-    public class ZALDETIAThreadBox5 : Form
+    public class ZALDETIAThreadBox5 : ZALDETIAThreadBox4
     {
         private volatile bool m_bUICreated;
         private volatile bool m_bCanceled;
 
-        public ZALDETIAThreadBox5(string sMessage, string sCaption)
+        public ZALDETIAThreadBox5(string sMessage, string sCaption) : base(sMessage, sCaption)
         {
-            Label lblMessage = new Label { Location = new Point(12, 9), Size = new Size(360, 20), Text = sMessage };
-            ProgressBar pbProgress = new ProgressBar { Location = new Point(12, 34), Size = new Size(360, 20), Style = ProgressBarStyle.Marquee };
-            Button btnCancel = new Button { Location = new Point(297, 62), Size = new Size(75, 24), Text = "&Cancel", DialogResult = DialogResult.Cancel };
-            btnCancel.Click += delegate { m_bCanceled = true; };
-            Controls.AddRange(new Control[] { lblMessage, pbProgress, btnCancel });
-            CancelButton = btnCancel;
-            ClientSize = new Size(384, 96);
-            FormBorderStyle = FormBorderStyle.FixedToolWindow;
-            ShowInTaskbar = false;
-            StartPosition = FormStartPosition.CenterParent;
-            Text = sCaption;
+            SetProgressBarStyleToMarquee();
+            ((Button)CancelButton).Click += delegate { m_bCanceled = true; };
         }
 
         /// <summary>The box is shown: a worker's Invoke reaches it.</summary>

@@ -54,11 +54,12 @@ namespace ZALDETIA.AdministrativeUI
         {
             butOpen = DialogLayout.Button("butOpen", "Open Selected Client", DialogResult.None);
             butOpen.Click += butOpen_Click;
+            Button butRetry = DialogLayout.Button("butRetry", "Edit Client", DialogResult.Retry);
             TableLayoutPanel table = DialogLayout.Begin(this, "Possible Duplicate Clients", null, 560, 300, butOpen,
                 DialogLayout.Button("butIgnore", "Save Anyway", DialogResult.Ignore),
-                DialogLayout.Button("butRetry", "Edit Client", DialogResult.Retry),
+                butRetry,
                 DialogLayout.Button("butAbort", "Close Without Saving", DialogResult.Abort));
-            CancelButton = (Button)Controls.Find("butRetry", true)[0];
+            CancelButton = butRetry;
             listDuplicates = DialogLayout.Row(table, "Matching clients", new ListView { Name = "listDuplicates", View = View.Details, FullRowSelect = true, MultiSelect = false, HideSelection = false }, true);
             listDuplicates.Columns.Add("Client", 220);
             listDuplicates.Columns.Add("Integration ID", 120);
