@@ -31,6 +31,7 @@ namespace WeltaRia
         SkipValidationContinueLogic,
         ufPercentP,
         Normal,
-        Unlocked
+        Unlocked,
+        Forced
     }
 }
