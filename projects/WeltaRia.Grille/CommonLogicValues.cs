@@ -32,6 +32,7 @@ namespace WeltaRia
         ufPercentP,
         Normal,
         Unlocked,
-        Forced
+        Forced,
+        CriteriaGroupLocked
     }
 }

@@ -1497,6 +1497,22 @@ namespace WeltaRia
         StaticRound,
         StaticRoundEqual,
         StaticTriple,
-        Tee
+        Tee,
+        SunburstCircle,
+        SunburstTrapezoid,
+        SunburstTrapezoidOverlay,
+        SunburstLeftSemicircle,
+        SunburstSemicircleOverlay,
+        SunburstLeftSemicircleOverlay,
+        SunburstRightSemicircleOverlay,
+        SunburstLeftQuartercircleOverlay,
+        SunburstRightQuartercircleOverlay,
+        SunburstRectangleOverlay,
+        SunburstPentagonOverlay,
+        SunburstHexagonOverlay,
+        SunburstArchedHexagonOverlay,
+        SunburstExactRightTriangle,
+        SunburstExactRightTriangle2,
+        RectangleSunburstOnSill
     }
 }

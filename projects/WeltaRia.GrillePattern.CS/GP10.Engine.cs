@@ -18,6 +18,24 @@ namespace WeltaRia.GrillePattern
             return GetJoineryType(oGlass);
         }
 
+        /// <summary>GP10 over another sunburst pattern's window, grille application, glass and data (073's GP11 shares GP10's structures).</summary>
+        private static GP10 Over(AGrillePattern pattern)
+        {
+            return new GP10 { window = pattern.window, Grilleapp = pattern.Grilleapp, glass = pattern.glass, DataAccess = pattern.DataAccess };
+        }
+
+        /// <summary>GP10's standard spoke angles, for a pattern of GP10's structures.</summary>
+        internal static void StandardSpokeAngles(AGrillePattern pattern, Glass oGlass, ref JoineryInfo TempJI)
+        {
+            Over(pattern).StandardSpokeAngles(oGlass, pattern.window, ref TempJI);
+        }
+
+        /// <summary>GP10's radius and spoke settings, for a pattern of GP10's structures.</summary>
+        internal static void SetRadiusSpokeSettings(AGrillePattern pattern, ref JoineryInfo TempJI, Glass oGlass)
+        {
+            Over(pattern).SetRadiusSpokeSettings(ref TempJI, oGlass, pattern.window);
+        }
+
         /// <summary>
         /// The overall box of the glass's division area: its daylight opening or its glass, as the
         /// joinery's DivisionStartPoint says, drawn in by the light-speed offsets. With no segments

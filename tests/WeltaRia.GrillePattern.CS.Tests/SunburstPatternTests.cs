@@ -5,7 +5,7 @@ using Xunit;
 
 namespace WeltaRia.GrillePattern.CS.Tests
 {
-    public class GP10Tests
+    public class SunburstPatternTests
     {
         private static readonly string BuildOutput = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin"));
 
@@ -20,15 +20,15 @@ namespace WeltaRia.GrillePattern.CS.Tests
         }
 
         /// <summary>
-        /// Pattern 10 as the class factory loads it, for a 48 x 30 unit of the given shape on grille
-        /// application 5, over one pane whose daylight opening runs from (2, 3) to (40, 27).
+        /// A sunburst pattern as the class factory loads it, for a 48 x 30 unit of the given shape on
+        /// grille application 5, over one pane whose daylight opening runs from (2, 3) to (40, 27).
         /// </summary>
-        private static dynamic LoadedPattern(WindowTypes shape, FacingTypes facing, string hubType, LookupDataAccess data)
+        private static dynamic LoadedPattern(string number, WindowTypes shape, FacingTypes facing, string hubType, LookupDataAccess data)
         {
             TelvoTia factory = new TelvoTia();
             factory.Initialize(false, null, BuildOutput, "Company", BuildOutput, null, (int)CompiledPKDLLTypes.VBNET, null, null,
                 -1, false, false, string.Empty, false, false, PKCacheLogLevels.None, false);
-            AGrillePattern pattern = (AGrillePattern)factory.GetObject("grillepattern", "10", "", 0);
+            AGrillePattern pattern = (AGrillePattern)factory.GetObject("grillepattern", number, "", 0);
             pattern.window = new Unit { Shape = shape, Width = 48, Height = 30, SeriesName = "Series", DataAccess = data, Dimensions = new DimensionList(),
                 Grilleapp = new clsGrilleApp { GAI = 5, BarThickness = 0.625f } };
 
@@ -48,11 +48,11 @@ namespace WeltaRia.GrillePattern.CS.Tests
         }
 
         [Fact]
-        public void ASunburstsSpokesAndOriginComeFromItsShapeFacingAndDaylightOpening()
+        public void GP10sSpokesAndOriginComeFromItsShapeFacingAndDaylightOpening()
         {
             LookupDataAccess data = new LookupDataAccess();
             data.Attributes["251|StandardSpokeAngles|3 Spokes|StaticDual"] = "40::90::140";
-            dynamic pattern = LoadedPattern(WindowTypes.StaticDual, FacingTypes.Bottom, "Open Hub", data);
+            dynamic pattern = LoadedPattern("10", WindowTypes.StaticDual, FacingTypes.Bottom, "Open Hub", data);
             dynamic joinery = pattern.GetJoineryTypeForPattern(pattern.glass[0]);
 
             // A dual unit's three standard spokes widen to 45/90/135 on glass 44 5/16 or wider: this
@@ -64,6 +64,28 @@ namespace WeltaRia.GrillePattern.CS.Tests
             // The spokes' origin of a bottom-facing pane is the unit's width less the right edge of
             // its division area: the daylight opening widened by the 11/32 surround turn-down.
             Assert.Equal(48f - (40f + 0.34375f), (float)joinery.SPO, 4);
+        }
+
+        [Fact]
+        public void GP11sSpokesDivideATrapezoidsArchEquallyUnlessItsShapeHasStandardAngles()
+        {
+            LookupDataAccess data = new LookupDataAccess();
+            dynamic pattern = LoadedPattern("11", WindowTypes.SunburstTrapezoidOverlay, FacingTypes.None, "Open Hub", data);
+            Glass pane = pattern.glass[0];
+            dynamic joinery = pattern.GetJoineryTypeForPattern(pane);
+
+            // A trapezoid's spokes divide its arch in equal lengths; an overlay unit may turn its lower
+            // rectangle off, and the pattern offers no open hub.
+            Assert.Equal("EqualArchLengths", joinery.SpokeAngleType.ToString());
+            Assert.True((bool)joinery.LowerRectangleYes_NoValid);
+            Assert.False(pane.Questions["Hub Type"].Answers["Open Hub"].Visible);
+            Assert.Equal("No Hub", pane.Questions["Hub Type"].Answers["Closed Hub"].DisplayName);
+
+            // A standard angle set for the pane's shape and spoke count takes their place.
+            data.Attributes["251|StandardSpokeAngles|3 Spokes|SunburstTrapezoidOverlay"] = "30::90::150";
+            joinery = pattern.GetJoineryTypeForPattern(pane);
+            Assert.Equal("Specified", joinery.SpokeAngleType.ToString());
+            Assert.Equal(new double[] { 30, 90, 150 }, (double[])joinery.StaticSpokeAngles);
         }
     }
 }
