@@ -93,7 +93,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             // raised during the load from writing into m_DT, which is still null then.
             backOrderReasonControl1.ReasonChanged += new EventHandler(backOrderReasonControl1_ReasonChanged);
             backOrderReasonControl1.CommentChanged += new EventHandler(backOrderReasonControl1_CommentChanged);
-            m_bShipmentIsPartiallyDeliverd = oShipment.Status == ShipmentStatus.PartialDelivery;
+            m_bShipmentIsPartiallyDeliverd = oShipment.Status == ShipmentStatus.PartiallyDelivered;
             m_oConfig = Config;
             SetSecuritySetting(AppObject);
             m_oAppObject = AppObject;
@@ -980,7 +980,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
             if (this.rbtnMarkAllAsLoaded.Checked)
             {
-                CompleteShipmentSelection = CompleteShipmentSelection.MarkAllWOLoaded;
+                CompleteShipmentSelection = CompleteShipmentSelection.LoadAll;
                 #region #60061- Issue fix
                 List<string> lstOnCreditHoldWO = new List<string>();
                 // Credit hold is checked only for Mark All. Each client is queried once and cached
@@ -1040,11 +1040,11 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             }
             else if (this.rbtnRemoveFromShipment.Checked)
             {
-                CompleteShipmentSelection = CompleteShipmentSelection.RemoveUnloaded;
+                CompleteShipmentSelection = CompleteShipmentSelection.RemoveFromShipment;
             }
             else if (this.rbtnMoveToAnotherShipment.Checked)
             {
-                CompleteShipmentSelection = CompleteShipmentSelection.MoveUnloaded;
+                CompleteShipmentSelection = CompleteShipmentSelection.MoveToShipment;
                 // With no target selected, the ID stays the current shipment's.
                 if (this.cbxMove.SelectedIndex != -1)
                 {
@@ -1813,7 +1813,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     // Relies on dsReasons from LoadReasons. The -1 blank at index 0 mirrors the
                     // blank entry in the list-mode combo.
                     this.ddlShipments.FillWithData(dsReasons.Tables[0], "BackOrderReasonID", "Reason");
-                    ddlShipments.Items.Insert(0, new iGDropDownListItem(string.Empty, -1));
+                    ddlShipments.Items.Insert(0, new iGDropDownListItem(-1, string.Empty));
                 }
             }
 
@@ -2158,7 +2158,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             {
                 AssemblySequence oAssemblySequence = new AssemblySequence();
                 oAssemblySequence = item.Tag as AssemblySequence;
-                if (Convert.ToBoolean(item.Cells["colChecked"].Value) == true && CompleteShipmentSelection != CompleteShipmentSelection.MarkAllWOLoaded)
+                if (Convert.ToBoolean(item.Cells["colChecked"].Value) == true && CompleteShipmentSelection != CompleteShipmentSelection.LoadAll)
                 {
                     if (oAssemblySequence != null)
                         this.partAssemblies.Add(oAssemblySequence);
@@ -2168,7 +2168,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                             this.selectWorkOrederIds.Add(Convert.ToInt32(item.Cells["colWorkOrderID"].Value));
                     }
                 }
-                else if (Convert.ToBoolean(item.Cells["colChecked"].Value) == false && CompleteShipmentSelection != CompleteShipmentSelection.MarkAllWOLoaded)
+                else if (Convert.ToBoolean(item.Cells["colChecked"].Value) == false && CompleteShipmentSelection != CompleteShipmentSelection.LoadAll)
                 {
                     if (oAssemblySequence == null)
                     {

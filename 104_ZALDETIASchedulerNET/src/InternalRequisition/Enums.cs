@@ -23,7 +23,12 @@ namespace ZALDETIA.SchedulerNET
         InTransit = 4,
         PartiallyDelivered = 5,
         // 013's split of a work order into assemblies skips a cancelled shipment.
-        Cancelled = 6
+        Cancelled = 6,
+        New = 7,
+        Planned = 8,
+        Scheduled = 9,
+        ReserveError = 10,
+        ReservePending = 11
     }
 
     // Shipping

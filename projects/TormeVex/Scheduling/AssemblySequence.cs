@@ -34,5 +34,8 @@ namespace TormeVex.Scheduling
         /// <summary>Set when the sequence goes to the shipment AddToNewShipmentID.</summary>
         public bool AddToNewShipment { get; set; }
         public int AddToNewShipmentID { get; set; }
+        // The back order reason and comment 013's shipment completion gives an assembly left off the shipment.
+        public int AssemblyInstanceBackOrderReasonID { get; set; }
+        public string AssemblyInstanceBackOrderComment { get; set; } = string.Empty;
 }
 }

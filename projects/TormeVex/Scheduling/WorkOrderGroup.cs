@@ -90,5 +90,7 @@ namespace TormeVex.Scheduling
         /// <summary>Set when the group's shipping values changed and it is to be saved.</summary>
         [Serialization(false)]
         public bool StatusUpdate { get; set; }
+        /// <summary>Set when the group's shipment is finished planning (013's RemoveWorkOrders then asks for back order reasons).</summary>
+        public bool IsFinishPlanning { get; set; }
 }
 }
