@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
 using TormeVex.Scheduling;
@@ -50,6 +51,40 @@ namespace ZALDETIA.TrackingShared
         public WorkOrder GetWorkOrderNumBased(string WorkOrderNumber)
         {
             return ReadWorkOrder(QuerySet("GetWorkOrderNumBased", "@WorkOrderNumber", WorkOrderNumber.Trim()));
+        }
+
+        /// <summary>The schedules the work order's sequences of the assembly are on, a sequence and schedule a row.</summary>
+        public virtual List<AssemblySequenceSchedule> GetAssemblySequenceSchedulesForWorkOrderAndAssembly(int WorkOrderID, int AssemblyID)
+        {
+            List<AssemblySequenceSchedule> schedules = new List<AssemblySequenceSchedule>();
+            foreach (DataRow row in Query("GetAssemblySequenceSchedulesForWorkOrderAndAssembly", "@WorkOrderID", WorkOrderID, "@AssemblyID", AssemblyID).Rows)
+            {
+                AssemblySequenceSchedule schedule = Fill(new AssemblySequenceSchedule(), row);
+                schedule.AssemblySequence = Fill(new AssemblySequence(), row);
+                schedule.Schedule = Fill(new MasterSchedule(), row);
+                schedules.Add(schedule);
+            }
+            return schedules;
+        }
+
+        /// <summary>The scans of the assembly sequence on the master schedule.</summary>
+        public virtual List<TrackingHistory> GetAssemblySequenceScheduleHistory(int AssemblySequenceID, int MasterScheduleID)
+        {
+            return ReadHistory(Query("GetAssemblySequenceScheduleHistory", "@AssemblySequenceID", AssemblySequenceID, "@MasterScheduleID", MasterScheduleID));
+        }
+
+        /// <summary>The scans of the assembly sequence on the master schedule, as the schedule's history keeps them.</summary>
+        public virtual List<TrackingHistory> GetAssemblyToMasterScheduleHistory(int AssemblySequenceID, int MasterScheduleID)
+        {
+            return ReadHistory(Query("GetAssemblyToMasterScheduleHistory", "@AssemblySequenceID", AssemblySequenceID, "@MasterScheduleID", MasterScheduleID));
+        }
+
+        private static List<TrackingHistory> ReadHistory(DataTable table)
+        {
+            List<TrackingHistory> history = new List<TrackingHistory>();
+            foreach (DataRow row in table.Rows)
+                history.Add(Fill(new TrackingHistory(), row));
+            return history;
         }
 
         /// <summary>The work order of the first result set, its assemblies (as Assembly) from the second; null when there is none.</summary>

@@ -20,7 +20,7 @@ namespace ZALDETIA.SchedulerNET.Tracking
         /// <summary>
         /// Set by DisplayAssembly and read by the Get methods and navigation handlers.
         /// </summary>
-        private ZALDETIA.TrackingShared.Assembly m_oAssembly;
+        private TormeVex.Scheduling.Assembly m_oAssembly;
         private TormeVex.Scheduling.WorkOrder m_oWorkOrder;
 
         #region Component Designer code
@@ -534,7 +534,7 @@ namespace ZALDETIA.SchedulerNET.Tracking
         /// <param name="wo">
         /// <see cref="TormeVex.Scheduling.WorkOrder">WorkOrder</see> object.
         /// </param>
-        public void DisplayAssembly(ZALDETIA.TrackingShared.Assembly assembly, TormeVex.Scheduling.WorkOrder wo)
+        public void DisplayAssembly(TormeVex.Scheduling.Assembly assembly, TormeVex.Scheduling.WorkOrder wo)
         {
             // Clears the previous assembly's values first, so a null assembly leaves every field
             // blank and the grid empty.
@@ -603,7 +603,7 @@ namespace ZALDETIA.SchedulerNET.Tracking
         private void DisplayCommonInfo()
         {
             llSalesOrderNumber.Text = m_oWorkOrder.SalesOrderNumber;
-            llLineItemNumber.Text = m_oWorkOrder.LineItemNumber;
+            llLineItemNumber.Text = m_oWorkOrder.LineItemNumber.ToString();
             llWorkOrderNumber.Text = m_oWorkOrder.WorkOrderNumber;
             lblAssembly.Text = m_oAssembly.AssemblyName;
             txtDescription.Text = m_oAssembly.Description;

@@ -2,7 +2,7 @@ namespace ZALDETIA.TrackingShared.Properties
 {
     /// <summary>
     /// The images of this assembly: XPPurchasing marks a completion day and XPViewShipping a ship
-    /// day on the work order chart (blank placeholders).
+    /// day on the work order chart; the others are 290's schedule assembly toolbar's (blank placeholders).
     /// </summary>
     internal class Resources
     {
@@ -26,6 +26,43 @@ namespace ZALDETIA.TrackingShared.Properties
         internal static global::System.Drawing.Bitmap XPViewShipping
         {
             get { return (global::System.Drawing.Bitmap)ResourceManager.GetObject("XPViewShipping"); }
+        }
+    
+
+        internal static global::System.Drawing.Bitmap XPInfo
+        {
+            get { return (global::System.Drawing.Bitmap)ResourceManager.GetObject("XPInfo"); }
+        }
+
+        internal static global::System.Drawing.Bitmap XPPaperwork
+        {
+            get { return (global::System.Drawing.Bitmap)ResourceManager.GetObject("XPPaperwork"); }
+        }
+
+        internal static global::System.Drawing.Bitmap XPRush
+        {
+            get { return (global::System.Drawing.Bitmap)ResourceManager.GetObject("XPRush"); }
+        }
+
+        internal static global::System.Drawing.Bitmap XPRemoveRush
+        {
+            get { return (global::System.Drawing.Bitmap)ResourceManager.GetObject("XPRemoveRush"); }
+        }
+
+        internal static global::System.Drawing.Bitmap XPRework
+        {
+            get { return (global::System.Drawing.Bitmap)ResourceManager.GetObject("XPRework"); }
+        }
+    
+
+        internal static global::System.Drawing.Bitmap XPHistory
+        {
+            get { return (global::System.Drawing.Bitmap)ResourceManager.GetObject("XPHistory"); }
+        }
+
+        internal static global::System.Drawing.Bitmap XPRushRework
+        {
+            get { return (global::System.Drawing.Bitmap)ResourceManager.GetObject("XPRushRework"); }
         }
     }
 }

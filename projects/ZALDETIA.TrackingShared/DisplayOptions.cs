@@ -1,0 +1,23 @@
+namespace ZALDETIA.TrackingShared
+{
+    /// <summary>
+    /// Written from its callers (283's tracking display controls and 290's ScheduleAssemblyControl; in no part):
+    /// the tracking views a search or a drill up or down shows. The upper-case names that 283's assembly view
+    /// climbs with are the same views under the older names (the tracking display switches on the others).
+    /// </summary>
+    public enum DisplayOptions
+    {
+        None = 0,
+        Main = 1,
+        SalesOrder = 2,
+        LineItem = 3,
+        WorkOrder = 4,
+        Assembly = 5,
+        AssemblySequence = 6,
+        Shipment = 7,
+        QUOTE = SalesOrder,
+        LINE_ITEM = LineItem,
+        WORK_ORDER = WorkOrder,
+        ASSEMBLY_SEQUENCE = AssemblySequence
+    }
+}

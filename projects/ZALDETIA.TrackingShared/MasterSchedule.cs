@@ -1,0 +1,13 @@
+using System.Collections.Generic;
+
+namespace ZALDETIA.TrackingShared
+{
+    /// <summary>Written from its callers (290's ScheduleAssemblyControl, 283's assembly view; in no part): a master
+    /// schedule as tracking shows it, with the assembly sequences scheduled on it.</summary>
+    public class MasterSchedule
+    {
+        public int MasterScheduleID { get; set; }
+        public string MasterScheduleName { get; set; } = string.Empty;
+        public List<AssemblySequenceSchedule> AssemblySequences { get; set; } = new List<AssemblySequenceSchedule>();
+    }
+}

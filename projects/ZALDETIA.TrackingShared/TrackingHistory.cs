@@ -1,0 +1,14 @@
+using System;
+
+namespace ZALDETIA.TrackingShared
+{
+    /// <summary>Written from its callers (the history list of 290's ScheduleAssemblyControl and 283's assembly view;
+    /// in no part): one scan of an assembly sequence on a schedule, as the schedule grid shows the last one.</summary>
+    public class TrackingHistory
+    {
+        public DateTime ScanTime { get; set; }
+        public TormeVex.Scheduling.AssemblyStatus Status { get; set; }
+        public string UserName { get; set; } = string.Empty;
+        public string Location { get; set; } = string.Empty;
+    }
+}
