@@ -181,13 +181,13 @@ namespace ZALDETIA.View.ViewGridAdapter
 
             Func<Object, Object> formatter = null;
 
-            // ScheduledDate is checked before ColumnType, so such a field is wrapped for its
+            // Schedule is checked before ColumnType, so such a field is wrapped for its
             // schedule comparer whatever its column type is.
-            if (field.FieldType == ViewFieldType.ScheduledDate )
+            if (field.FieldType == ViewFieldType.Schedule )
             {
                 formatter = (value) => new SortByScheduleViewField(field, value.ToString());
             }
-            else if (field.FieldType == ViewFieldType.Drawing) 
+            else if (field.FieldType == ViewFieldType.Image) 
             {
                 formatter = (value) =>
                 {
@@ -359,49 +359,33 @@ namespace ZALDETIA.View.ViewGridAdapter
         {
             ZALDETIA.Controls.GroupGrid.Aggregates.AggregateAction AggregateAction;
             // The switch compares integer values, so the two enums are matched by member.
-            // FirstValueByType maps to ByFirstType, and unknown values map to None.
+            // The range and yes/no summaries have no aggregate and map to None.
             switch ((Int32) SummaryType)
             {
                 case (Int32) ViewFieldSummaryType.None:
                     AggregateAction = ZALDETIA.Controls.GroupGrid.Aggregates.AggregateAction.None;
                     break;
-                case (Int32) ViewFieldSummaryType.Average:
+                case (Int32) ViewFieldSummaryType.NumericAverage:
                     AggregateAction = ZALDETIA.Controls.GroupGrid.Aggregates.AggregateAction.Average;
-                    break;
-                case (Int32) ViewFieldSummaryType.ByType:
-                    AggregateAction = ZALDETIA.Controls.GroupGrid.Aggregates.AggregateAction.ByType;
-                    break;
-                case (Int32) ViewFieldSummaryType.CollectAll:
-                    AggregateAction = ZALDETIA.Controls.GroupGrid.Aggregates.AggregateAction.CollectAll;
                     break;
                 case (Int32) ViewFieldSummaryType.Count:
                     AggregateAction = ZALDETIA.Controls.GroupGrid.Aggregates.AggregateAction.Count;
                     break;
-                case (Int32) ViewFieldSummaryType.DistinctCount:
-                    AggregateAction =ZALDETIA.Controls.GroupGrid.Aggregates.AggregateAction.DistinctCount;
-                    break;
-                case (Int32) ViewFieldSummaryType.DistinctList:
-                    AggregateAction = ZALDETIA.Controls.GroupGrid.Aggregates.AggregateAction.DistinctList;
-                    break;
-                case (Int32) ViewFieldSummaryType.FirstValueByType:
-                    AggregateAction = ZALDETIA.Controls.GroupGrid.Aggregates.AggregateAction.ByFirstType;
-                    break;
-                case (Int32) ViewFieldSummaryType.List:
-                    AggregateAction = ZALDETIA.Controls.GroupGrid.Aggregates.AggregateAction.List;
-                    break;
-                case (Int32) ViewFieldSummaryType.Max:
+                case (Int32) ViewFieldSummaryType.NumericMax:
+                case (Int32) ViewFieldSummaryType.DateMax:
                     AggregateAction = ZALDETIA.Controls.GroupGrid.Aggregates.AggregateAction.Max;
                     break;
-                case (Int32) ViewFieldSummaryType.Min:
+                case (Int32) ViewFieldSummaryType.NumericMin:
+                case (Int32) ViewFieldSummaryType.DateMin:
                     AggregateAction = ZALDETIA.Controls.GroupGrid.Aggregates.AggregateAction.Min;
                     break;
-                case (Int32) ViewFieldSummaryType.Sum:
+                case (Int32) ViewFieldSummaryType.NumericSum:
                     AggregateAction = ZALDETIA.Controls.GroupGrid.Aggregates.AggregateAction.Sum;
                     break;
-                case (Int32)ViewFieldSummaryType.FirstValue:
+                case (Int32)ViewFieldSummaryType.First:
                     AggregateAction = ZALDETIA.Controls.GroupGrid.Aggregates.AggregateAction.FirstValue;
                     break;
-                case (Int32)ViewFieldSummaryType.LastValue:
+                case (Int32)ViewFieldSummaryType.Last:
                     AggregateAction = ZALDETIA.Controls.GroupGrid.Aggregates.AggregateAction.LastValue;
                     break;
                     
@@ -540,7 +524,7 @@ namespace ZALDETIA.View.ViewGridAdapter
                     {
                         column.SortComparer = new SortByQuoteNumberComparer();
                     }
-                    else if (field.FieldType == ViewFieldType.ScheduledDate)
+                    else if (field.FieldType == ViewFieldType.Schedule)
                     {
                         column.SortComparer = SortByScheduleViewField.Comparer;
                     }

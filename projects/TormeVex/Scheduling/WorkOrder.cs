@@ -286,6 +286,12 @@ namespace TormeVex.Scheduling
         public static readonly IComparer SortByShippingIntegrationID = new KeyComparer(o => o.ShippingIntegrationID, false);
         public static readonly IComparer SortByDropNumber = new KeyComparer(o => o.DropNumber, false);
 
+        /// <summary>By work order number, as SortByWorkOrderNumber (294's work order column comparer calls it).</summary>
+        public int CompareTo(WorkOrder other)
+        {
+            return SortByWorkOrderNumber.Compare(this, other);
+        }
+
         /// <summary>Line numbers are text ("10", "9.1"); numeric ones compare by value.</summary>
         private static IComparable LineNumberKey(string lineNumber)
         {
