@@ -6,6 +6,7 @@ namespace TenTec.Windows.iGridLib
     {
         MiddleCenter,
         MiddleLeft,
+        MiddleRight,
         BottomCenter
     }
 }
