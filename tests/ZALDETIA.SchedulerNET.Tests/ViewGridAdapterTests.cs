@@ -121,5 +121,25 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(new[] { "||No", "12||No", "x|n/a|Yes" }, Shown(grid, 3));
             }
         }
+
+        [Fact]
+        public void ACapacityViewsPercentagesShowAsPercentsAlignedRightAndHeldRowsYellow()
+        {
+            BaseView view = new BaseView();
+            view.Fields.Add(new ViewField { ID = 1, Name = "Work Order", DefaultSortIndex = 0 });
+            view.Fields.Add(new ViewField { ID = 2, Name = "Percentage" });
+            AddRow(view, new ViewTag { StartDateAutoOverRide = true }, "1", "45");
+            AddRow(view, new ViewTag { StartDateAutoOverRide = true, Hold = true }, "2", "n/a");
+
+            using (GroupGridControl grid = new GroupGridControl())
+            {
+                new CapacityViewGridAdapter(grid).LoadData(view);
+
+                Assert.Equal(new[] { "1|" + (0.45).ToString("P2"), "2|n/a" }, Shown(grid, 2));
+                Assert.Equal(TenTec.Windows.iGridLib.iGContentAlignment.MiddleRight, grid.Rows[0].Cells[1].TextAlign);
+                Assert.Equal(Color.Yellow, grid.Rows[1].Cells[0].BackColor);
+                Assert.NotEqual(Color.Yellow, grid.Rows[0].Cells[0].BackColor);
+            }
+        }
     }
 }
