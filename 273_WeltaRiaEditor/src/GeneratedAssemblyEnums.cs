@@ -429,7 +429,6 @@ namespace WeltaRiaEditor
         MultiChoiceNumeric,
         FreeNumeric,
         FreeText,
-        FreeFormText = FreeText, // here, Mono prints the first commit's names (see below)
         MultiChoiceText,
         FreePricedChoice,
         MultiChoice,
@@ -450,10 +449,14 @@ namespace WeltaRiaEditor
         Binary,
         Combo,
         // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
-        MultiChoiceAnswer = MultiChoiceNumeric,
-        FreeFormNumeric = FreeNumeric,
-        List = MultiChoiceText,
+        // With SingleSelect (122's global preferences generator: the nomenclature's brand question, one brand
+        // chosen by its number) no order keeps 0's first-commit name: it prints as MultiChoiceAnswer.
         Text = FreeText,
+        MultiChoiceAnswer = MultiChoiceNumeric,
+        FreeFormText = FreeText,
+        SingleSelect = MultiChoiceNumeric,
+        List = MultiChoiceText,
+        FreeFormNumeric = FreeNumeric,
     }
     
     public enum QuickCodeTypes {
@@ -1364,6 +1367,8 @@ namespace WeltaRiaEditor
         SpecifyUnit,
         UpdatePricingRollUp,
         WarnIfOptionMissing,
+        // 122's global preferences generator: the rules that hide preference questions
+        PreferenceHidingRule,
         // In this order (and beside its member) Mono's ToString, a binary search of the sorted values, prints the first commit's names.
         WindowQuestionSetting = WindowQASetting,
         WindowDrawing = DetailDrawing,

@@ -184,6 +184,19 @@ namespace WeltaRia
         RuleQuestionText,
         MaterialDispName,
         DropObject,
-        ConfiguratorSetting
+        ConfiguratorSetting,
+        // 122's global preferences generator (GenerateGlobalPreferences) names these for the preference XML's headers, questions and answers
+        GlobUIWindowGroups,
+        GlobUIWrappingQuestionGroups,
+        GlobUIWrappingQuestions,
+        GlobUIWrappingQuestionAnswers,
+        GlobUIGrilleApplications,
+        GlobUIGrilleApplicationAnswers,
+        GlobUIWindowsetWindowQuestions,
+        GlobUIWindowsetWindowQuestionAnswers,
+        GlobUIGrillePatterns,
+        GrillePatternTranslations,
+        GridPatternTranslations,
+        GrilleGroupTranslations
     }
 }

@@ -34,5 +34,7 @@ namespace WeltaRia
         Database = PKDLLDataMethod,
         Injected = PKGeneratedQAMethod,
         InjectedWithDatabaseFallback = PKGeneratedQAMethod,
+        // 122's global preferences generator loads the translations for the preference XML under this method (every table).
+        GlobalChangesPreferences = XML + 1,
     }
 }

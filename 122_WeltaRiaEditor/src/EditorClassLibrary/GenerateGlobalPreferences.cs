@@ -708,7 +708,7 @@ namespace WeltaRiaEditor.EditorClassLibrary
                             primaryTranslator = new Translator(pm, true, CultureInfo.GetCultureInfo(lcid), pk);
                             // Translation data is loaded while both connections are open.
                             // Translate calls later run after the connections are disposed.
-                            primaryTranslator.LoadAllTranslationData(PKDataMethods.GlobalChangesPreferences);
+                            primaryTranslator.LoadAllTranslationData(PKDataMethods.GlobalChangesPreferences, null);
                         }
                     }
 
@@ -911,7 +911,7 @@ namespace WeltaRiaEditor.EditorClassLibrary
                 {
                     // The group question IDs are fetched only when translating, so without a
                     // translator the type and pattern names stay untranslated.
-                    m_oAO.DataAccess.GetGroupQuestionIDs(ref GrilleGQID_GGT, ref GrilleTypeGQID_GGT, ref GrillePatternGQID_GGT);
+                    m_oAO.DataAccess.GetGroupQuestionIDs(out GrilleTypeGQID_GGT, out GrillePatternGQID_GGT, out GrilleGQID_GGT);
                     if (!string.IsNullOrEmpty(GrillePatternGQID_GGT))
                     {
                         string translatedName = translator.Translate(sGrillesDisplayName, TranslationTables.GrilleGroupTranslations, GrillePatternGQID_GGT, "DisplayName");
