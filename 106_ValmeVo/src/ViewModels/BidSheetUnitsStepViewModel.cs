@@ -100,7 +100,8 @@ namespace ValmeVo.ViewModels
             PopulateClientExtraFields(oClient);
             // Each brand has its own series caches, because series names and renames come from
             // that brand's configurator.
-            foreach (int iBrandID in m_iBrandList)
+            // No list (null) means no restriction, as the other callers of GetBrandsAllowed read it: every brand.
+            foreach (int iBrandID in m_iBrandList ?? m_oAppObject.DataAccess.GetAllBrands(false).Select(b => b.BrandID).ToList())
             {
                 Dictionary<int, string> dicWSIDSeriesName = new Dictionary<int, string>();
                 Dictionary<string, string> dicSeriesNameRenamedSeriesName = new Dictionary<string, string>();

@@ -26,7 +26,8 @@ namespace ZALDETIA.WinControls
 			SelectedFloatingHoliday = day;
 			cboWeek = AddChoice("Week", Enum.GetValues(typeof(FloatingOfMonth)), day.Week);
 			cboDayOfWeek = AddChoice("Day", Enum.GetValues(typeof(DayOfWeek)), (DayOfWeek)day.DayOfWeek);
-			cboMonth = AddChoice("Month", CultureInfo.CurrentCulture.DateTimeFormat.MonthNames, null);
+			// MonthNames ends with an empty thirteenth name (the calendar's thirteenth month), which is no month here.
+			cboMonth = AddChoice("Month", Array.FindAll(CultureInfo.CurrentCulture.DateTimeFormat.MonthNames, name => name.Length > 0), null);
 			cboMonth.SelectedIndex = day.Month - 1;
 			txtDescription = AddText("Description", day.Description);
 		}
