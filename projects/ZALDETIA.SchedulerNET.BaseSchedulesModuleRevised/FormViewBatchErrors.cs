@@ -1,0 +1,16 @@
+using System.Collections;
+
+namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
+{
+    /// <summary>
+    /// Written from its caller (108's BatchControl, View Errors); in no part. The batches' errors in 082's error list
+    /// (FormViewErrors, which the complete queue monitor shows its errors in).
+    /// </summary>
+    public class FormViewBatchErrors : FormViewErrors
+    {
+        public void Initialize(BaseDataAccess DataAccess, ArrayList BatchIDs)
+        {
+            Initialize(DataAccess.GetBatchErrors(BatchIDs));
+        }
+    }
+}
