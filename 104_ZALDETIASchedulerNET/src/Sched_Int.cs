@@ -510,6 +510,8 @@ namespace ZALDETIA.SchedulerNET
         ExternalContainerReport = ExternalContainer,
         // 082's AddSchedule fetches the schedule's paperwork and cut list reports under this type.
         PaperworkOnly,
+        // 283's tracking window offers an assembly's paperwork reports under this type.
+        AssemblyPaperwork,
     }
 
     /// <summary>

@@ -25,6 +25,78 @@ namespace ZALDETIA.TrackingShared
             m_iCommandTimeOut = CommandTimeOut;
         }
 
+        /// <summary>As the six-argument one; the tracking window also hands in the work calendar, start date and ship date buffer settings.</summary>
+        public TrackingDataAccess(string ConnectionString, int ResolutionHeight, int ResolutionWidth, int CommandTimeOut, clsUser User, bool DealerSystem,
+            bool UseWorkCalendar, bool StartDateAutoOverRide, int ShipDateBufferDays)
+            : this(ConnectionString, ResolutionHeight, ResolutionWidth, CommandTimeOut, User, DealerSystem)
+        {
+        }
+
+        /// <summary>The line item of the number ("100-1 1of"), with its work orders; null when there is none.</summary>
+        public LineItem GetLineItemNumBased(string LineItemNumber)
+        {
+            return ReadLineItem(QuerySet("GetLineItemNumBased", "@LineItemNumber", LineItemNumber));
+        }
+
+        public LineItem GetLineItemIDBased(Guid LineItemID)
+        {
+            return ReadLineItem(QuerySet("GetLineItemIDBased", "@LineItemID", LineItemID));
+        }
+
+        /// <summary>The line items of the sales order (quote), with their work orders.</summary>
+        public List<LineItem> GetLineItemsForSalesOrder(Guid QuoteID)
+        {
+            DataSet result = QuerySet("GetLineItemsForSalesOrder", "@QuoteID", QuoteID);
+            List<LineItem> items = new List<LineItem>();
+            if (result.Tables.Count > 0)
+                foreach (DataRow row in result.Tables[0].Rows)
+                    items.Add(Fill(new LineItem(), row));
+            if (result.Tables.Count > 1)
+                foreach (DataRow row in result.Tables[1].Rows)
+                    foreach (LineItem item in items)
+                        if (item.LineItemID.Equals(row["LineItemID"]))
+                            item.WorkOrders.Add(Fill(new WorkOrder(), row));
+            return items;
+        }
+
+        public AssemblySequence GetAssemblySequenceIDBased(int AssemblySequenceID)
+        {
+            return ReadSequence(Query("GetAssemblySequenceIDBased", "@AssemblySequenceID", AssemblySequenceID));
+        }
+
+        /// <summary>The line item's assemblies, a row each with their Status (a byte, UpdateStatus), in the first table.</summary>
+        public DataSet GetLineItemAssemblyStatus(LineItem LineItem)
+        {
+            return QuerySet("GetLineItemAssemblyStatus", "@LineItemID", LineItem.LineItemID);
+        }
+
+        /// <summary>The line item's unit configuration (its answers) as XML; empty when it has none.</summary>
+        public string GetLineItemUnitConfigurationXML(Guid LineItemID)
+        {
+            DataTable table = Query("GetLineItemUnitConfigurationXML", "@LineItemID", LineItemID);
+            return table.Rows.Count == 0 || table.Rows[0].IsNull(0) ? string.Empty : Convert.ToString(table.Rows[0][0]);
+        }
+
+        /// <summary>Sets the line item back to the production status and removes what tracking recorded for it.</summary>
+        public void RollbackLineItemProductionStatus(Guid LineItemID, TormeVex.Quotation.ProductionStatus Status, string LineItemNumber, string SalesOrderNumber,
+            string UserName, Guid MachineID)
+        {
+            QuerySet("RollbackLineItemProductionStatus", "@LineItemID", LineItemID, "@ProductionStatus", (int)Status, "@LineItemNumber", LineItemNumber,
+                "@SalesOrderNumber", SalesOrderNumber, "@UserName", UserName, "@MachineID", MachineID);
+        }
+
+        /// <summary>The line item of the first result set, its work orders from the second; null when there is none.</summary>
+        private LineItem ReadLineItem(DataSet result)
+        {
+            if (result.Tables.Count == 0 || result.Tables[0].Rows.Count == 0)
+                return null;
+            LineItem item = Fill(new LineItem(), result.Tables[0].Rows[0]);
+            if (result.Tables.Count > 1)
+                foreach (DataRow row in result.Tables[1].Rows)
+                    item.WorkOrders.Add(Fill(new WorkOrder(), row));
+            return item;
+        }
+
         public Assembly GetAssembly(int AssemblyID)
         {
             DataTable table = Query("GetAssembly", "@AssemblyID", AssemblyID);
@@ -109,13 +181,14 @@ namespace ZALDETIA.TrackingShared
             return sequence;
         }
 
-        private DataTable Query(string procedure, params object[] parameters)
+        protected internal DataTable Query(string procedure, params object[] parameters)
         {
             DataSet result = QuerySet(procedure, parameters);
             return result.Tables.Count > 0 ? result.Tables[0] : new DataTable();
         }
 
-        private DataSet QuerySet(string procedure, params object[] parameters)
+        /// <summary>The result sets of the stored procedure; the scheduler's tracking window reads its sales orders and shipments through it.</summary>
+        protected internal virtual DataSet QuerySet(string procedure, params object[] parameters)
         {
             using (SqlConnection connection = new SqlConnection(m_sConnectionString))
             {
@@ -130,7 +203,7 @@ namespace ZALDETIA.TrackingShared
         }
 
         /// <summary>The item filled from the row's columns of the same name (TormeVex.ModelData.Fill).</summary>
-        private static T Fill<T>(T item, DataRow row)
+        protected internal static T Fill<T>(T item, DataRow row)
         {
             TormeVex.ModelData.Fill(item, row);
             return item;

@@ -14,3 +14,26 @@ namespace ZALDETIA.TrackingShared
 
     public delegate void PrintPaperworkForAssemblies(List<int> alAssemblySequenceIDs, int masterScheduleID);
 }
+
+namespace ZALDETIA.TrackingShared
+{
+    // Written from their caller (283's tracking display subscribes to its five views' events; in no part).
+
+    /// <summary>Show the view with the item of the two IDs (an assembly and its work order).</summary>
+    public delegate void DrillUpDown2Event(DisplayOptions display, string SearchID1, string SearchID2);
+
+    /// <summary>The chosen line items (to unlock, or to show the attributes of).</summary>
+    public delegate void LineItemsEvent(List<LineItem> lineItems);
+
+    /// <summary>The chosen work orders (to change the status of).</summary>
+    public delegate void WorkOrdersEvent(List<TormeVex.Scheduling.WorkOrder> workOrders);
+
+    /// <summary>The work order (to mark back ordered).</summary>
+    public delegate void WorkOrderIDEvent(int workOrderID);
+
+    /// <summary>The work order whose comment is edited.</summary>
+    public delegate void WorkOrderCommentEvent(TormeVex.Scheduling.WorkOrder workOrder);
+
+    /// <summary>The container to show.</summary>
+    public delegate void ContainerEvent(int containerID);
+}

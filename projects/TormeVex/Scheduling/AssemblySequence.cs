@@ -37,5 +37,15 @@ namespace TormeVex.Scheduling
         // The back order reason and comment 013's shipment completion gives an assembly left off the shipment.
         public int AssemblyInstanceBackOrderReasonID { get; set; }
         public string AssemblyInstanceBackOrderComment { get; set; } = string.Empty;
+        // What tracking shows of a sequence (283's tracking window and assembly view, 290's ScheduleAssemblyControl):
+        // its order, its assembly, where it is and how it is flagged.
+        public Guid QuoteID { get; set; }
+        public Assembly Assembly { get; set; }
+        public string Location { get; set; } = string.Empty;
+        public string SubLocation { get; set; } = string.Empty;
+        public DateTime StartDate { get; set; }
+        public bool Rush { get; set; }
+        public bool Rework { get; set; }
+        public bool Reject { get; set; }
 }
 }

@@ -1,12 +1,17 @@
 namespace ZALDETIA.SchedulerNET.Properties
 {
-    /// <summary>The tracking views' toolbar image, which 283's copy of this class holds (a blank placeholder): the parts
+    /// <summary>The tracking views' toolbar image and the tracking window's crumb separator, which 283's copy of this class holds (a blank placeholder): the parts
     /// build as one assembly, where 082's copy stands for the class, so it is added to it here.</summary>
     internal partial class Resources
     {
         internal static System.Drawing.Bitmap XPInfo
         {
             get { return (System.Drawing.Bitmap)ResourceManager.GetObject("XPInfo", Culture); }
+        }
+
+        internal static System.Drawing.Bitmap XPArrowRightGrey
+        {
+            get { return (System.Drawing.Bitmap)ResourceManager.GetObject("XPArrowRightGrey", Culture); }
         }
     }
 }

@@ -1,0 +1,10 @@
+namespace ZALDETIA.ApplicationConfiguration
+{
+    /// <summary>Written from its caller (283's tracking window hands it to the sales order view; in no part): the
+    /// tracking settings.</summary>
+    public partial class clsApplicationConfiguration
+    {
+        /// <summary>Whether a sales order shows one status summed over its line items.</summary>
+        public bool ShowAggregateQuoteStatuses { get; private set; }
+    }
+}
