@@ -280,7 +280,7 @@ namespace ZALDETIA.SchedulerNET
             {
                 string configDir = typeof(BaseComponentsModule).Assembly.Location;
                 // The preference file sits in the folder that holds the module's assembly.
-                this.m_sPreferenceFile = configDir.Substring(0, configDir.LastIndexOf(@"\")) + @"\" + ComponentsListViewControl.PREFERENCE_FILE_NAME;
+                this.m_sPreferenceFile = Path.GetDirectoryName(configDir) + @"\" + ComponentsListViewControl.PREFERENCE_FILE_NAME;
             }
 			
 			this.LoadPreferences();
