@@ -124,6 +124,57 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
         }
 
+        /// <summary>
+        /// A sequence search shows the sequence with the master schedule it is on; its paperwork on that schedule offers
+        /// the schedule's assembly paperwork reports in the report chooser.
+        /// </summary>
+        [Fact]
+        public void ASequencesPaperworkOffersItsSchedulesAssemblyPaperwork()
+        {
+            TrackingData data = new TrackingData();
+            data.Results["GetAssemblySequenceNumBased"] = new[] { Rows("AssemblySequenceID:System.Int32,SequenceNumber:System.Int32,WorkOrderID:System.Int32,WorkOrderNumber,SalesOrderNumber,LineItemNumber:System.Int32,AssemblyID:System.Int32,AssemblyName",
+                new object[] { 41, 1001, 8, "5001 2of2", "SO-9", 1, 13, "Sash" }) };
+            data.Results["GetAssemblySequenceSchedulesForWorkOrderAndAssembly"] = new[] { Rows("AssemblySequenceID:System.Int32,MasterScheduleID:System.Int32,MasterScheduleName,Status:System.Int32",
+                new object[] { 41, 3, "Saws", 1 }, new object[] { 42, 4, "Glazing", 0 }) };
+            SchedulerData bda = new SchedulerData();
+            bda.Initialize("", "", "", Guid.Empty, RecordingDataAccess.Configured("").SchedulerConfiguration, null, "");
+            List<string> offered = new List<string>();
+            EventHandler closeChooser = (sender, e) =>
+            {
+                foreach (Form open in Application.OpenForms.Cast<Form>().Where(f => f is ReportChooser).ToList())
+                {
+                    offered.Add(open.Text);
+                    open.Close();
+                }
+            };
+            using (Form form = new Form())
+            using (TrackingDisplayControl window = new TrackingDisplayControl { Dock = DockStyle.Fill })
+            {
+                form.Controls.Add(window);
+                form.Show();
+                window.Initialize(bda, data, bda.SchedulerConfiguration, AppObject());
+
+                window.DoSearch(2, "1001");
+                Assert.Equal("SO# SO-9 > LI 1 > WO# 5001 2of2 > Assembly Sash > Sequence# 1001", Crumbs(window));
+                Assert.Contains("Schedule Saws InProduction", VisibleList(window).Items.Cast<ListViewItem>().Select(i => i.Text + " " + i.SubItems[1].Text));
+
+                ToolStripMenuItem paperwork = (ToolStripMenuItem)VisibleList(window).ContextMenuStrip.Items[0];
+                Assert.Equal(new[] { "Saws" }, paperwork.DropDownItems.Cast<ToolStripItem>().Select(i => i.Text));
+                Application.Idle += closeChooser;
+                try
+                {
+                    typeof(ToolStripItem).GetMethod("OnClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                        .Invoke(paperwork.DropDownItems[0], new object[] { EventArgs.Empty });
+                }
+                finally
+                {
+                    Application.Idle -= closeChooser;
+                }
+                Assert.Single(offered);
+                Assert.Contains("GetScheduleReportsForMasterSchedule 3 " + (int)SchedulerActiveReportTypes.AssemblyPaperwork, bda.Asked);
+            }
+        }
+
         /// <summary>A sales order number the database doesn't hold is named as not found on the crumb, which is no link, and no view is shown.</summary>
         [Fact]
         public void ASalesOrderNotFoundIsSaidSoAndNoViewIsShown()
@@ -148,13 +199,13 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
     
         /// <summary>The components' line items by stored procedure, and the quote number of a line item, in place of the scheduler database.</summary>
-        private class ComponentsData : BaseDataAccess
+        private class SchedulerData : BaseDataAccess
         {
             public readonly List<string> Asked = new List<string>();
 
             protected override DataTable Query(string procedure, params object[] parameters)
             {
-                Asked.Add(procedure);
+                Asked.Add(procedure + string.Concat(parameters.Where((p, i) => i % 2 == 1).Select(p => " " + p)));
                 return procedure == "GetPickListViewItems"
                     ? Rows("LineItemID,WorkOrderID:System.Int32,WorkOrderNumber", new object[] { "5f3b2c1a-0000-4000-8000-000000000001", 7, "5001 1of1" },
                         new object[] { "5f3b2c1a-0000-4000-8000-000000000002", 8, "5002 1of1" })
@@ -175,7 +226,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         [Fact]
         public void TheChosenComponentOpensTheTrackingWindowOnItsOrder()
         {
-            ComponentsData data = new ComponentsData();
+            SchedulerData data = new SchedulerData();
             RecordingDataAccess configured = RecordingDataAccess.Configured("");
             data.Initialize("", "", "", Guid.Empty, configured.SchedulerConfiguration, null, "");
             using (Form form = new Form())

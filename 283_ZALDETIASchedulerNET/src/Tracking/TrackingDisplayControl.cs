@@ -316,10 +316,9 @@ namespace ZALDETIA.SchedulerNET.Tracking
         else
         {
           string assemblyLocation = typeof(TrackingDisplayControl).Assembly.Location;
-          // Outside a terminal session the XML goes beside this assembly. The folder is the text
-          // before the last backslash of its location, so "C:\App\Sched.dll" gives
-          // "C:\App\TrackingSchedulePaperwork.xml".
-          strFilePath = assemblyLocation.Substring(0, assemblyLocation.LastIndexOf("\\")) + "\\TrackingSchedulePaperwork.xml";
+          // Outside a terminal session the XML goes beside this assembly, in the folder of its
+          // location, so "C:\App\Sched.dll" gives "C:\App\TrackingSchedulePaperwork.xml".
+          strFilePath = Path.GetDirectoryName(assemblyLocation) + "\\TrackingSchedulePaperwork.xml";
         }
 
         // The assembly sequence IDs are written as a view filter, and the returned ID scopes the

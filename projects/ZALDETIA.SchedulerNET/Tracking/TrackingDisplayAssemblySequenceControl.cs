@@ -6,11 +6,14 @@ using ZALDETIA.TrackingShared;
 namespace ZALDETIA.SchedulerNET.Tracking
 {
     /// <summary>Written from its caller (283's TrackingDisplayControl; in no part): one assembly sequence, its
-    /// assembly, work order, place and flags a row each; Up climbs to the assembly (with its work order). Rush and
-    /// rework (with the right to edit work orders) act on it.</summary>
+    /// assembly, work order, place, flags and the master schedules it is on a row each; Up climbs to the assembly
+    /// (with its work order). Paperwork prints a schedule's paperwork for it; rush and rework (with the right to edit
+    /// work orders) act on it.</summary>
     public class TrackingDisplayAssemblySequenceControl : TrackingListView
     {
         private AssemblySequence m_oSequence;
+        private TrackingDataAccess m_oDataAccess;
+        private readonly System.Windows.Forms.ToolStripMenuItem miPaperwork = new System.Windows.Forms.ToolStripMenuItem("Paperwork");
 
         public event DrillUpDownEvent ClimbUp;
         public event DrillUpDown2Event ClimbUp2;
@@ -24,8 +27,10 @@ namespace ZALDETIA.SchedulerNET.Tracking
 
         public void Initialize(TrackingDataAccess da, SchedulerConfiguration config, clsApplicationObject AppObject, bool EditWorkOrderAllowed)
         {
+            m_oDataAccess = da;
             m_oAlternateRowColor = config.AlternateRowColor;
             cmItems.Items.Clear();
+            cmItems.Items.Add(miPaperwork);
             if (!EditWorkOrderAllowed)
                 return;
             AddMenu("Rework...", () => { if (m_oSequence != null) Rework?.Invoke(m_oSequence.WorkOrderNumber, m_oSequence.SequenceNumber, 0); });
@@ -52,6 +57,17 @@ namespace ZALDETIA.SchedulerNET.Tracking
             AddRow(null, "Rush", aseq.Rush);
             AddRow(null, "Rework", aseq.Rework);
             AddRow(null, "Reject", aseq.Reject);
+            miPaperwork.DropDownItems.Clear();
+            if (aseq.Assembly == null)
+                return;
+            foreach (AssemblySequenceSchedule schedule in m_oDataAccess.GetAssemblySequenceSchedulesForWorkOrderAndAssembly(aseq.WorkOrderID, aseq.Assembly.AssemblyID))
+                if (schedule.AssemblySequence.AssemblySequenceID == aseq.AssemblySequenceID)
+                {
+                    AddRow(null, "Schedule", schedule.Schedule.MasterScheduleName + " " + schedule.Status);
+                    int masterScheduleID = schedule.Schedule.MasterScheduleID;
+                    miPaperwork.DropDownItems.Add(schedule.Schedule.MasterScheduleName, null,
+                        (s, e) => Paperwork?.Invoke(new List<int> { aseq.AssemblySequenceID }, masterScheduleID));
+                }
         }
 
         /// <summary>Selects the row that names the part code (the sequence's own rows name no part sequence).</summary>
