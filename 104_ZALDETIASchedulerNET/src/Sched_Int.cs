@@ -81,6 +81,7 @@ namespace ZALDETIA.SchedulerNET
     {
         None = 0,
         Service = 1,
+        Costing = 2,
     }
 
     /// <summary>

@@ -134,7 +134,7 @@ namespace ZALDETIA.SchedulerNET
                 else
                 {
                     //Load the assembly containing the integration class.
-                    Assembly loadedAssembly = Assembly.Load(integrationAssembly);
+                    System.Reflection.Assembly loadedAssembly = System.Reflection.Assembly.Load(integrationAssembly);
 
                     if (loadedAssembly != null)
                     {

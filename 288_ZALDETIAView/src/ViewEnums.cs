@@ -456,6 +456,7 @@ namespace ZALDETIA.View
         Default = 10,
         SchedulerView = 11,
         ALL = 12,
+        Report = 13,
     }
 
     /// <summary>

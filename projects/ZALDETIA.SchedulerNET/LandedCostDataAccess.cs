@@ -1,5 +1,7 @@
+using System.Linq;
 using System.Collections.Generic;
 using System.Data;
+using TormeVex.Purchasing;
 
 namespace ZALDETIA.SchedulerNET
 {
@@ -13,8 +15,8 @@ namespace ZALDETIA.SchedulerNET
             m_oDA = DataAccess;
         }
 
-        /// <summary>The purchase order's landed costs with their filters, the filters matched to the parts.</summary>
-        public List<LandedCost> GetLandedCosts(string PurchaseOrderID, List<PurchasedPart> Parts)
+        /// <summary>The purchase order's landed costs with their filters.</summary>
+        public List<LandedCost> GetLandedCosts(int PurchaseOrderID)
         {
             DataSet data = m_oDA.RunQuerySet("GetLandedCosts", "@PurchaseOrderID", PurchaseOrderID);
             List<LandedCost> costs = new List<LandedCost>();
@@ -30,7 +32,7 @@ namespace ZALDETIA.SchedulerNET
             return costs;
         }
 
-        public void SaveLandedCosts(List<LandedCost> LandedCosts, string PurchaseOrderID)
+        public void SaveLandedCosts(IEnumerable<LandedCost> LandedCosts, int PurchaseOrderID)
         {
             m_oDA.RunExecute("DeleteLandedCosts", "@PurchaseOrderID", PurchaseOrderID);
             foreach (LandedCost cost in LandedCosts)
@@ -38,7 +40,7 @@ namespace ZALDETIA.SchedulerNET
                 m_oDA.RunExecute("SaveLandedCost", "@PurchaseOrderID", PurchaseOrderID, "@LandedCostTemplateID", cost.LandedCostTemplateID,
                     "@Name", cost.Name, "@Description", cost.Description, "@Cost", cost.Cost, "@CostType", (int)cost.CostType,
                     "@RateType", (int)cost.RateType, "@DistributionMethod", (int)cost.DistributionMethod, "@Order", cost.Order,
-                    "@PPGFilterIDs", string.Join(",", cost.PPGFilterIDs));
+                    "@PPGFilterIDs", string.Join(",", cost.Filters.Where(f => f.PPGFilter != null).Select(f => f.PPGFilter.PurchasedPartsGroupID)));
             }
         }
     }

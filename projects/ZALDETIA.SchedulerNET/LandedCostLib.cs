@@ -1,6 +1,7 @@
 using System;
 using System.ComponentModel;
 using System.Data;
+using TormeVex.Purchasing;
 using System.Globalization;
 using System.Reflection;
 

@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Data;
+using TormeVex.Purchasing;
 using TormeVex.Scheduling;
 
 namespace ZALDETIA.SchedulerNET
@@ -78,7 +79,7 @@ namespace ZALDETIA.SchedulerNET
             ArrayList parts = new ArrayList();
             foreach (DataRow row in table.Rows)
             {
-                PurchasedPart part = new PurchasedPart(m_oDA);
+                PurchasedPart part = new PurchasedPart();
                 BaseDataAccess.FillObject(part, row);
                 parts.Add(part);
             }
@@ -88,7 +89,7 @@ namespace ZALDETIA.SchedulerNET
         public void SavePurchasedParts(PurchasedPart Part)
         {
             m_oDA.RunExecute("SavePurchasedPart", "@PurchaseOrderID", Part.PurchaseOrderID, "@PartSequenceID", Part.PartSequenceID,
-                "@ItemMasterID", Part.ItemMasterID, "@Quantity", Part.Quantity, "@Description", Part.Description, "@Cost", Part.Cost,
+                "@ItemMasterID", Part.ItemMasterID, "@Quantity", Part.Quantity, "@Description", Part.Description, "@Cost", Part.BaseCost,
                 "@Status", (int)Part.Status, "@VendorPartNumber", Part.VendorPartNumber, "@Comment", Part.Comment, "@GLAccountNumber", Part.GLAccountNumber,
                 "@PurchasedPartOrder", Part.PurchasedPartOrder);
         }

@@ -4,28 +4,10 @@ using System.ComponentModel;
 using System.Data;
 using System.Drawing;
 using System.Windows.Forms;
+using TormeVex.Purchasing;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>How a vendor discount template's amount is taken (stored as a byte).</summary>
-    public enum VendorDiscountType : byte
-    {
-        Auto,
-        Cost,
-        Manual,
-        Markup
-    }
-
-    /// <summary>What an Auto vendor discount's rate is worked out from (stored as a byte).</summary>
-    public enum VendorDiscountRateType : byte
-    {
-        Auto,
-        [Description("Part Instruction")]
-        PartInstruction,
-        [Description("Part Number")]
-        PartNumber
-    }
-
     /// <summary>The vendor discount templates' calls.</summary>
     public partial class BaseDataAccess
     {

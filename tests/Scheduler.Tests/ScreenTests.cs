@@ -6,6 +6,7 @@ using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using MindFusion.Scheduling.WinForms;
+using TormeVex.Purchasing;
 using TormeVex.Scheduling;
 using TormeVex.Security;
 using Xunit;

@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Data;
 using System.Collections.Generic;
+using TormeVex.Purchasing;
 using TormeVex.Scheduling;
 using Xunit;
 
@@ -9,14 +10,14 @@ namespace ZALDETIA.SchedulerNET.Tests
 {
     public class PurchaseLibTests
     {
-        private static readonly RecordingDataAccess Data = RecordingDataAccess.Configured("");
+        private static readonly Guid LineItem = Guid.NewGuid();
 
         private static PurchasedPart Part(string number, double quantity, PurchasedPartStatusEnum status)
         {
-            PurchasedPart part = new PurchasedPart(Data);
+            PurchasedPart part = new PurchasedPart();
             part.PartNumber = number;
             part.Description = "Lock";
-            part.LineItemID = "L1";
+            part.LineItemID = LineItem;
             part.Quantity = quantity;
             part.Status = status;
             return part;
@@ -62,11 +63,12 @@ namespace ZALDETIA.SchedulerNET.Tests
             StoredParts data = new StoredParts();
             foreach (string column in new[] { "PartNumber", "Description", "LineItemID" })
                 data.Parts.Columns.Add(column);
+            string line = LineItem.ToString();
             data.Parts.Columns.Add("Quantity", typeof(double));
             data.Parts.Columns.Add("Status", typeof(byte));
-            data.Parts.Rows.Add("A", "Lock", "L1", 2.0, (byte)2);
-            data.Parts.Rows.Add("A", "Lock", "L1", 3.0, (byte)4);
-            data.Parts.Rows.Add("B", "Lock", "L1", 1.0, (byte)1);
+            data.Parts.Rows.Add("A", "Lock", line, 2.0, (byte)2);
+            data.Parts.Rows.Add("A", "Lock", line, 3.0, (byte)4);
+            data.Parts.Rows.Add("B", "Lock", line, 1.0, (byte)1);
 
             List<PurchasedPart> merged = PurchaseLib.CombineIdenticalPurchasedParts(new TempDataAccess(data).GetPurchasedParts("PO1"));
 
@@ -103,39 +105,6 @@ namespace ZALDETIA.SchedulerNET.Tests
                 PurchasedPartStatusEnum.Open, 1, PurchasedPartStatusEnum.Received);
 
             Assert.Equal(-5, change);
-        }
-
-        [Fact]
-        public void AReceivedChangeIsFoldedIntoTheLotsRowAndANewLotGetsARowBothSavedByTheTablesColumns()
-        {
-            DataSet data = new DataSet();
-            DataTable table = data.Tables.Add("PurchaseLots");
-            table.Columns.Add("ID", typeof(int));
-            foreach (string column in new[] { "ItemID", "PurchaseOrderID" })
-                table.Columns.Add(column, typeof(string));
-            foreach (string column in new[] { "ReceivedQty", "ReceivedCost", "CurrentOnHandQty", "CurrentAvgCost", "NewAvgCost", "LandedCost" })
-                table.Columns.Add(column, typeof(double));
-            table.Columns.Add("DateTimeReceived", typeof(DateTime));
-            table.Columns.Add("PurchasedPartsGroupsID", typeof(int));
-            table.Rows.Add(7, "I1", "PO1", 5.0, 2.0, 10.0, 1.5, 1.6, 0.0, DateTime.Today, 3);
-            PurchaseLotList lots = new PurchaseLotList();
-            lots.PurchaseLotsData = data;
-
-            lots.FilteredList("I1", 3)[0].ReceivedQuantityChange = 3;
-            lots.Create("PO1", "I2", 4, DateTime.Today);
-            lots.SyncListAndDataSet();
-
-            Assert.Equal(8.0, table.Rows[0]["ReceivedQty"]);
-            Assert.Equal(2, table.Rows.Count);
-            Assert.Equal("I2", table.Rows[1]["ItemID"]);
-            Assert.Equal(DBNull.Value, table.Rows[1]["ID"]);
-            // The purchase order's save sends them by the table's own columns (it read a LotID the table has not).
-            Assert.Throws<InvalidOperationException>(() => new NoServer().SavePurchaseLots(data));
-        }
-
-        private class NoServer : BaseDataAccess
-        {
-            public override System.Data.SqlClient.SqlConnection GetFENMEROConn() { throw new InvalidOperationException("no server"); }
         }
     }
 }

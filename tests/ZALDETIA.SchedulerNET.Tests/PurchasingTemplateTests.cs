@@ -2,6 +2,7 @@ using System;
 using System.Data;
 using System.Windows.Forms;
 using Xunit;
+using TormeVex.Purchasing;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {

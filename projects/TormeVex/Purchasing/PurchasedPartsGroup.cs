@@ -19,7 +19,7 @@ namespace TormeVex.Purchasing
         public bool Reintegrate { get; set; }
         public int PartOrder { get; set; }
         public int ItemMasterID { get; set; }
-        public string PartID { get; set; } = string.Empty;
+        public int PartID { get; set; }
         public string PartCode { get; set; } = string.Empty;
         public string PartNumber { get; set; } = string.Empty;
         public string Description { get; set; } = string.Empty;
@@ -29,7 +29,7 @@ namespace TormeVex.Purchasing
         public string VendorDescription { get; set; } = string.Empty;
         public string LineItemDescription { get; set; } = string.Empty;
         public string PartInstructionDescription { get; set; } = string.Empty;
-        public List<Instruction> PartInstructions { get; set; } = new List<Instruction>();
+        public Dictionary<string, string> PartInstructions { get; set; } = new Dictionary<string, string>();
         public string VendorPartNumber { get; set; } = string.Empty;
         public string GroupingKey { get; set; } = string.Empty;
         public string ItemMasterExtraField1 { get; set; } = string.Empty;
@@ -49,7 +49,7 @@ namespace TormeVex.Purchasing
 
         public double Quantity { get; set; }
         public double? QuantityOriginal { get; set; }
-        public double QuantityValidated { get; set; }
+        public double? QuantityValidated { get; set; }
         public double QuantityReceived { get; set; }
         public double PreviousQuantityReceived { get; set; }
         public double QuantityStock { get; set; }
@@ -57,7 +57,7 @@ namespace TormeVex.Purchasing
         public double Volume { get; set; }
         public double Weight { get; set; }
 
-        public decimal BaseCost { get; set; }
+        public double BaseCost { get; set; }
         public decimal LandedCost { get; set; }
         public decimal NetCost { get; set; }
         public bool ExceedsMaxCost { get; set; }
@@ -72,14 +72,58 @@ namespace TormeVex.Purchasing
         public string WorkOrderNumber { get; set; } = string.Empty;
         public bool UpdateWorkOrderLink { get; set; }
 
-        /// <summary>The order's part records this line groups (a ZALDETIA.SchedulerNET.PurchasedPart each).</summary>
-        public System.Collections.ArrayList PurchasedParts { get; set; } = new System.Collections.ArrayList();
+        /// <summary>The order's part records this line groups.</summary>
+        public List<PurchasedPart> PurchasedParts { get; set; } = new List<PurchasedPart>();
+
+        /// <summary>The line's share of the order's discounts (negative).</summary>
+        public decimal Discount { get; set; }
+        public string VarianceName { get; set; } = string.Empty;
+        public string VarianceDescription { get; set; } = string.Empty;
+        public string VarianceComment { get; set; } = string.Empty;
+        public string VendorPartExtraField1 { get; set; } = string.Empty;
+        public string VendorPartExtraField2 { get; set; } = string.Empty;
+
+        /// <summary>The line's base cost times its quantity.</summary>
+        internal decimal ExtendedCost { get { return (decimal)BaseCost * (decimal)Quantity; } }
+
+        /// <summary>
+        /// Whether the other line is the same line of the order: same part code, both cancelled or both not, the same
+        /// trimmed description (unless IgnoreDescription) and the same sales line item.
+        /// </summary>
+        public bool IsIdenticalTo(PurchasedPartsGroup Other, bool IgnoreDescription)
+        {
+            return Other != null && PartCode == Other.PartCode
+                && (Status == PurchasedPartStatusEnum.Cancelled) == (Other.Status == PurchasedPartStatusEnum.Cancelled)
+                && (IgnoreDescription || Description.Trim() == Other.Description.Trim())
+                && LineItemID == Other.LineItemID;
+        }
+
+        /// <summary>Whether the discount's filters let this line through.</summary>
+        public bool DiscountApplies(VendorDiscount Discount, bool IgnoreDescription)
+        {
+            return Discount.Applies(this, IgnoreDescription);
+        }
+
+        /// <summary>Whether the landed cost's filters let this line through.</summary>
+        public bool LandedCostApplies(LandedCost Cost, bool IgnoreDescription)
+        {
+            return Cost.Applies(this, IgnoreDescription);
+        }
+
+        /// <summary>Cancels the line and its part records, or puts them back open.</summary>
+        public void UpdateCanceledStatus(bool Cancelled)
+        {
+            PurchasedPartStatusEnum status = Cancelled ? PurchasedPartStatusEnum.Cancelled : PurchasedPartStatusEnum.Open;
+            Status = status;
+            foreach (PurchasedPart part in PurchasedParts)
+                part.Status = status;
+        }
 
         public object Clone()
         {
             PurchasedPartsGroup clone = (PurchasedPartsGroup)MemberwiseClone();
-            clone.PurchasedParts = new System.Collections.ArrayList(PurchasedParts);
-            clone.PartInstructions = new List<Instruction>(PartInstructions);
+            clone.PurchasedParts = new List<PurchasedPart>(PurchasedParts);
+            clone.PartInstructions = new Dictionary<string, string>(PartInstructions);
             return clone;
         }
     }

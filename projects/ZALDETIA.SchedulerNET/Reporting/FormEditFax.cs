@@ -66,6 +66,9 @@ namespace ZALDETIA.SchedulerNET
             CancelButton = cancel;
         }
 
+        /// <summary>The date the fax is held until (a purchase order's vendor hold date); MinValue sends it at once.</summary>
+        public DateTime HoldDate { get; set; }
+
         /// <summary>Queues the fax without asking, to the number last given for its parent.</summary>
         public void NoDisplayedFax()
         {
@@ -106,6 +109,7 @@ namespace ZALDETIA.SchedulerNET
                     SubmitterUserID = m_oAppObject.User.UserID,
                     FaxDataParentIDType = m_eParentType,
                     Header = txtHeader.Text,
+                    HoldDate = HoldDate,
                 };
                 if (m_iMethod == (int)FaxEmailMethods.Email)
                     fax.Email = txtFaxNumber.Text.Trim();

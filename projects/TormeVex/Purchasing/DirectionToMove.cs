@@ -1,0 +1,9 @@
+namespace TormeVex.Purchasing
+{
+    /// <summary>Written from its callers (285's editor moves a line up or down); in no part.</summary>
+    public enum DirectionToMove
+    {
+        UP,
+        DOWN
+    }
+}

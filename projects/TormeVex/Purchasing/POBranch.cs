@@ -1,0 +1,15 @@
+namespace TormeVex.Purchasing
+{
+    /// <summary>Written from its callers (285's purchase order editor); in no part. A branch a purchase order ships to.</summary>
+    public class POBranch
+    {
+        public int BranchID { get; set; }
+        public int ParentBranchID { get; set; }
+        public string Name { get; set; } = string.Empty;
+
+        public override string ToString()
+        {
+            return Name;
+        }
+    }
+}

@@ -1,0 +1,184 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Data;
+using System.Data.SqlClient;
+using System.Linq;
+using TormeVex.Inventory;
+using ZALDETIA.InventoryManager;
+using ZALDETIA.View;
+
+namespace ZALDETIA.SchedulerNET
+{
+    /// <summary>
+    /// Written from its callers (285's purchase order report, discount and landed cost controls, PurchasingClassLibrary
+    /// and PurchasingReportingLogicRevised); in no part. The revised purchase order's calls. A call handed a connection
+    /// runs on it; handed none, on its own.
+    /// </summary>
+    public partial class BaseDataAccess
+    {
+        private DataTable QueryOn(SqlConnection Connection, string procedure, params object[] parameters)
+        {
+            if (Connection == null)
+                return Query(procedure, parameters);
+            DataTable table = new DataTable();
+            new SqlDataAdapter(Procedure(Connection, procedure, parameters)).Fill(table);
+            return table;
+        }
+
+        public virtual DataTable GetVendor(int VendorID)
+        {
+            return GetVendor(VendorID.ToString());
+        }
+
+        /// <summary>The first view of the type, or null.</summary>
+        public virtual IView GetFirstViewByViewType(ViewTypes ViewType)
+        {
+            return GetAllViews(ViewType).Cast<IView>().FirstOrDefault();
+        }
+
+        /// <summary>Fills the view with the order's normal parts (item master and part sequence IDs) from the vendor shipped to the branch, of the transfer types.</summary>
+        public virtual void GetSpecialOrderPartViewItems(IView View, List<int> TransferTypes, object Paging, List<Tuple<int, int>> Parts, int VendorID, int BranchID, bool ForPurchaseOrder)
+        {
+            FillViewItems(View, Query("GetPurchaseOrderPartViewItems", "@Parts", string.Join(",", Parts.Select(p => p.Item1 + ":" + p.Item2)),
+                "@TransferTypes", string.Join(",", TransferTypes), "@VendorID", VendorID, "@BranchID", BranchID, "@ForPurchaseOrder", ForPurchaseOrder));
+        }
+
+        /// <summary>Fills the view with the order's special order parts (item master and part sequence IDs).</summary>
+        public virtual void GetOrderPartViewItems(IView View, List<Tuple<int, int>> Parts)
+        {
+            FillViewItems(View, Query("GetPurchaseOrderSpecialPartViewItems", "@Parts", string.Join(",", Parts.Select(p => p.Item1 + ":" + p.Item2))));
+        }
+
+        /// <summary>Tables Template, Filters and RelatedItemMasterIDs of the discount template.</summary>
+        public virtual DataSet GetVendorDiscountTemplateByTemplateID(int TemplateID)
+        {
+            return Named(QuerySet("GetVendorDiscountTemplateByTemplateID", "@VendorDiscountTemplateID", TemplateID), "Template", "Filters", "RelatedItemMasterIDs");
+        }
+
+        public virtual void GetVendorDiscountTemplateFiltersAndRelatedItemMasterIDsForTemplate(int TemplateID, out DataTable Filters, out DataTable RelatedItemMasterIDs)
+        {
+            DataSet data = Named(QuerySet("GetVendorDiscountTemplateFiltersAndRelatedItemMasterIDs", "@VendorDiscountTemplateID", TemplateID), "Filters", "RelatedItemMasterIDs");
+            Filters = data.Tables["Filters"];
+            RelatedItemMasterIDs = data.Tables["RelatedItemMasterIDs"];
+        }
+
+        /// <summary>Tables Templates, Filters and RelatedItemMasterIDs of the vendor's default discount templates for stock (false) or other orders.</summary>
+        public virtual DataSet GetDefaultDiscountTemplatesForVendor(int VendorID, bool ForNonStock)
+        {
+            return Named(QuerySet("GetDefaultDiscountTemplatesForVendor", "@VendorID", VendorID, "@ForNonStock", ForNonStock), "Templates", "Filters", "RelatedItemMasterIDs");
+        }
+
+        /// <summary>The result sets under the names the callers read; a missing set is an empty table.</summary>
+        private static DataSet Named(DataSet Data, params string[] Names)
+        {
+            for (int i = 0; i < Names.Length; i++)
+            {
+                if (i < Data.Tables.Count)
+                    Data.Tables[i].TableName = Names[i];
+                else
+                    Data.Tables.Add(new DataTable(Names[i]));
+            }
+            return Data;
+        }
+
+        /// <summary>The active landed cost templates.</summary>
+        public virtual DataTable GetLandedCostTemplates()
+        {
+            return Query("GetLandedCostTemplates");
+        }
+
+        public virtual DataTable GetLandedCostTemplateByTemplateID(int TemplateID)
+        {
+            return Query("GetLandedCostTemplateByTemplateID", "@LandedCostTemplateID", TemplateID);
+        }
+
+        public virtual DataTable GetLandedCostTemplateFiltersByTemplateID(int TemplateID)
+        {
+            return Query("GetLandedCostTemplateFiltersByTemplateID", "@LandedCostTemplateID", TemplateID);
+        }
+
+        public virtual DataTable GetLandedCostTemplatesThatApply(int VendorID, bool ForNonStock)
+        {
+            return Query("GetLandedCostTemplatesThatApply", "@VendorID", VendorID, "@ForNonStock", ForNonStock);
+        }
+
+        public virtual DataTable GetLandedCostTemplateFiltersThatApply(int VendorID)
+        {
+            return Query("GetLandedCostTemplateFiltersThatApply", "@VendorID", VendorID);
+        }
+
+        /// <summary>The vendor's shipment of the name (0 when there is none); SameName tells whether one of the name exists.</summary>
+        public virtual int GetVendorShipmentIDForNameAndVendor(int VendorID, string Name, out bool SameName)
+        {
+            DataTable table = Query("GetVendorShipmentIDForNameAndVendor", "@VendorID", VendorID, "@Name", Name);
+            SameName = table.Rows.Count > 0;
+            return SameName && !table.Rows[0].IsNull(0) ? Convert.ToInt32(table.Rows[0][0]) : 0;
+        }
+
+        /// <summary>Per discount template (VendorDiscountTemplateID, TotalDiscountsForTemplate), the shipment's other orders' discounts.</summary>
+        public virtual DataTable GetTotalDiscountsForVendorShipment(int VendorShipmentID, int ExcludedPurchaseOrderID)
+        {
+            return Query("GetTotalDiscountsForVendorShipment", "@VendorShipmentID", VendorShipmentID, "@PurchaseOrderID", ExcludedPurchaseOrderID);
+        }
+
+        /// <summary>Per landed cost template (LandedCostTemplateID, TotalLandedCostsForTemplate), the shipment's other orders' costs.</summary>
+        public virtual DataTable GetTotalLandedCostsForVendorShipment(int VendorShipmentID, int ExcludedPurchaseOrderID)
+        {
+            return Query("GetTotalLandedCostsForVendorShipment", "@VendorShipmentID", VendorShipmentID, "@PurchaseOrderID", ExcludedPurchaseOrderID);
+        }
+
+        public virtual void UpdateSentFlagForPurchaseOrders(List<int> PurchaseOrderIDs, bool IsSent)
+        {
+            foreach (int id in PurchaseOrderIDs)
+                Execute("UpdateSentFlagForPurchaseOrder", "@PurchaseOrderID", id, "@IsSent", IsSent);
+        }
+
+        /// <summary>All active report definitions with their sub-reports.</summary>
+        public virtual ArrayList GetAllActiveReportSubReports()
+        {
+            return GetAllActiveReportsIncludingSubReports();
+        }
+
+        public virtual bool IsItemMasterLotControlled(int ItemMasterID, SqlConnection Connection)
+        {
+            return Convert.ToBoolean(ScalarOn(Connection, "IsItemMasterLotControlled", "@ItemMasterID", ItemMasterID) ?? false);
+        }
+
+        public virtual DataTable GetUnitsOfMeasureForItemMaster(int ItemMasterID, bool IncludeInactive, SqlConnection Connection)
+        {
+            return QueryOn(Connection, "GetUnitsOfMeasureForItemMaster", "@ItemMasterID", ItemMasterID, "@IncludeInactive", IncludeInactive);
+        }
+
+        /// <summary>The currency's current rate against the base currency (1 when none is stored).</summary>
+        public virtual double GetCurrentExchangeRate(int CurrencyID, SqlConnection Connection)
+        {
+            object rate = ScalarOn(Connection, "GetCurrentExchangeRate", "@CurrencyID", CurrencyID);
+            return rate == null || rate == DBNull.Value ? 1.0 : Convert.ToDouble(rate);
+        }
+
+        /// <summary>The item master's associated item masters of the type (SecondaryItemMasterID, ServiceQuantity).</summary>
+        public virtual DataTable GetAssociatedItemMastersForItemMaster(int ItemMasterID, AssociatedItemMasterType Type, bool ActiveOnly, SqlConnection Connection)
+        {
+            return QueryOn(Connection, "GetAssociatedItemMastersForItemMaster", "@ItemMasterID", ItemMasterID, "@Type", (int)Type, "@ActiveOnly", ActiveOnly);
+        }
+
+        public virtual decimal GetStandardCostForItemMaster(string ItemMasterID, SqlConnection Connection)
+        {
+            object cost = ScalarOn(Connection, "GetStandardCostForItemMaster", "@ItemMasterID", ItemMasterID);
+            return cost == null || cost == DBNull.Value ? 0M : Convert.ToDecimal(cost);
+        }
+
+        public virtual InventoryItem GetInventoryItem(int ItemMasterID, SqlConnection Connection)
+        {
+            return GetInventoryItem(ItemMasterID);
+        }
+
+        /// <summary>The vendor's part location for the item at the branch, or null.</summary>
+        public virtual VendorPart GetVendorPartLocation(int ItemMasterID, int BranchID, int VendorID)
+        {
+            List<VendorPart> parts = FillList<VendorPart>(Query("GetVendorPartLocation", "@ItemMasterID", ItemMasterID, "@BranchID", BranchID, "@VendorID", VendorID));
+            return parts.Count > 0 ? parts[0] : null;
+        }
+    }
+}
