@@ -379,6 +379,7 @@ namespace ZALDETIA.SchedulerNET
         ScanItemToContainer = 4,
         ScanInventoryTransfer = 5,
         ScanReceivePartsByLI = 6,
+        ReceivePartsByLI = ScanReceivePartsByLI,
         ScanPrintLabel = 7,
         ScanInventoryBelowReorderPoint = 8,
         ScanInventoryFromDelayedPO = 9,

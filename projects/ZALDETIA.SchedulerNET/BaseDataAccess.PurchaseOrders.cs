@@ -174,6 +174,35 @@ namespace ZALDETIA.SchedulerNET
             return GetInventoryItem(ItemMasterID);
         }
 
+        /// <summary>The purchase order's variance reasons (VarianceTypeID, VarianceName...).</summary>
+        public virtual DataTable GetAllVarianceReasons()
+        {
+            return Query("GetAllVarianceReasons");
+        }
+
+        /// <summary>Records a variance of the reason on the purchase order line, stamped with who added it and when.</summary>
+        public virtual void AddPurchasedPartsGroupsVariance(int PurchasedPartsGroupsID, int VarianceReasonID, string AddedBy)
+        {
+            Execute("AddPurchasedPartsGroupsVariance", "@PurchasedPartsGroupsID", PurchasedPartsGroupsID, "@VarianceTypeID", VarianceReasonID, "@AddedBy", AddedBy);
+        }
+
+        public virtual void UpdatePurchaseOrderStatus(string PurchaseOrderID, TormeVex.Scheduling.PurchasedPartStatusEnum Status)
+        {
+            Execute("UpdatePurchaseOrderStatus", "@PurchaseOrderID", PurchaseOrderID, "@Status", (int)Status);
+        }
+
+        public virtual void MarkPurchaseOrderAsOutstanding(string PurchaseOrderID)
+        {
+            Execute("MarkPurchaseOrderAsOutstanding", "@PurchaseOrderID", PurchaseOrderID);
+        }
+
+        /// <summary>A special order line's work order number, sales order number and client, in that order (fewer when the part sequence is not found).</summary>
+        public virtual List<string> GetPOInfoForSpecialOrder(string PurchaseOrderNumber, int PartSequenceID)
+        {
+            DataTable table = Query("GetPOInfoForSpecialOrder", "@PurchaseOrderNumber", PurchaseOrderNumber, "@PartSequenceID", PartSequenceID);
+            return table.Rows.Count == 0 ? new List<string>() : table.Rows[0].ItemArray.Select(value => Convert.ToString(value)).ToList();
+        }
+
         /// <summary>The vendor's part location for the item at the branch, or null.</summary>
         public virtual VendorPart GetVendorPartLocation(int ItemMasterID, int BranchID, int VendorID)
         {

@@ -1,3 +1,4 @@
+using System;
 using System.Data;
 using TormeVex.Scheduling;
 
@@ -18,11 +19,13 @@ namespace ZALDETIA.SchedulerNET
             return order;
         }
 
-        /// <summary>Receives a quantity of a purchased parts group into the branch (and sub-location, when given).</summary>
-        public virtual void ReceivePurchasedPartGroup(int PurchasedPartsGroupsID, double ReceivingQuantity, PurchasedPartStatusEnum Status, string PurchaseOrderID, int BranchID, int? SubLocationID)
+        /// <summary>Receives a quantity of a purchased parts group into the branch (and sub-location, when given); the group's
+        /// status after it (the status handed in when the server returns none).</summary>
+        public virtual PurchasedPartStatusEnum ReceivePurchasedPartGroup(int PurchasedPartsGroupsID, double ReceivingQuantity, PurchasedPartStatusEnum Status, string PurchaseOrderID, int BranchID, int? SubLocationID)
         {
-            Execute("ReceivePurchasedPartGroup", "@PurchasedPartsGroupsID", PurchasedPartsGroupsID, "@ReceivingQuantity", ReceivingQuantity,
+            object status = Scalar("ReceivePurchasedPartGroup", "@PurchasedPartsGroupsID", PurchasedPartsGroupsID, "@ReceivingQuantity", ReceivingQuantity,
                 "@Status", (int)Status, "@PurchaseOrderID", PurchaseOrderID, "@BranchID", BranchID, "@SubLocationID", SubLocationID);
+            return status == null || status == DBNull.Value ? Status : (PurchasedPartStatusEnum)Convert.ToInt32(status);
         }
     }
 }

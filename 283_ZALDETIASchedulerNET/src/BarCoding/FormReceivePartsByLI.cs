@@ -604,11 +604,11 @@ namespace ZALDETIA.SchedulerNET.BarCoding
         /// </summary>
         private void SavePreferences()
         {
-            ZALDETIA.Production.ScanPreferencesList prefs = new ZALDETIA.Production.ScanPreferencesList();
+            ScanPreferencesList prefs = new ScanPreferencesList();
   
-            prefs.ScanPreferencesEnum = ZALDETIA.Production.ScanPreferencesEnum.ReceivePartsByLI;
+            prefs.ScanPreferencesEnum = ScanPreferencesEnum.ReceivePartsByLI;
 
-            ZALDETIA.Production.ScanPreferences pref = new ZALDETIA.Production.ScanPreferences();
+            ScanPreferences pref = new ScanPreferences();
             pref.Name = checkContinousLine.Text;
             pref.Value = Convert.ToString(checkContinousLine.Checked);
       
@@ -618,7 +618,7 @@ namespace ZALDETIA.SchedulerNET.BarCoding
 
         private void LoadPreference() 
         {
-            ZALDETIA.Production.ScanPreferencesList prefs = m_oDA.LoadPreferencesScanning(ZALDETIA.Production.ScanPreferencesEnum.ReceivePartsByLI);
+            ScanPreferencesList prefs = m_oDA.LoadPreferencesScanning(ScanPreferencesEnum.ReceivePartsByLI);
             // If the stored value cannot be read, the error is swallowed and the designer default
             // (checked) stays.
             try

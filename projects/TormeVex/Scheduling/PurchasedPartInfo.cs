@@ -4,6 +4,9 @@ namespace TormeVex.Scheduling
     public class PurchasedPartInfo
     {
         public int PurchasedPartsGroupsID { get; set; }
+        public string PurchaseOrderID { get; set; } = string.Empty;
+        public string PurchaseOrderNumber { get; set; } = string.Empty;
+        public int PartSequenceID { get; set; }
         public bool IsStock { get; set; }
         public string ItemMasterCode { get; set; } = string.Empty;
         public string PartCode { get; set; } = string.Empty;
