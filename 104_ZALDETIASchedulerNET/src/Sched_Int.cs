@@ -81,6 +81,7 @@ namespace ZALDETIA.SchedulerNET
     {
         None = 0,
         Service = 1,
+        Costing = 2,
     }
 
     /// <summary>
@@ -378,6 +379,7 @@ namespace ZALDETIA.SchedulerNET
         ScanItemToContainer = 4,
         ScanInventoryTransfer = 5,
         ScanReceivePartsByLI = 6,
+        ReceivePartsByLI = ScanReceivePartsByLI,
         ScanPrintLabel = 7,
         ScanInventoryBelowReorderPoint = 8,
         ScanInventoryFromDelayedPO = 9,
