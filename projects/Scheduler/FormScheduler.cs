@@ -65,6 +65,7 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Invoicing", "Invoices", () => { StandardInvoiceControl control = new StandardInvoiceControl(); control.Initialize(m_oAppObject, m_oDataAccess, m_oConfig, Icon); return control; });
             AddScreen("Invoicing", "Credit Invoices", () => { CreditInvoiceControl control = new CreditInvoiceControl(); control.Initialize(m_oAppObject, m_oDataAccess, m_oConfig, Icon); return control; });
             AddScreen("Bar Coding", "Receive Parts", () => { FormReceiveParts form = new FormReceiveParts(); form.Initialize(m_oDataAccess, m_oConfig); return form; });
+            AddScreen("Bar Coding", "Receive Parts By Line", () => { FormReceivePartsByLI form = new FormReceivePartsByLI(); form.Initialize(m_oDataAccess, m_oConfig, m_oAppObject); return form; });
             AddScreen("Bar Coding", "Inventory Adjustment", () => { FormScanInventoryAdjustment form = new FormScanInventoryAdjustment(); if (form.Initialize(m_oDataAccess)) return form; form.Dispose(); return null; });
             AddScreen("Bar Coding", "Inventory Count", () => new FormScanInventoryCount(m_oDataAccess, m_oAppObject));
             AddScreen("Bar Coding", "Inventory Request", () => new FormInventoryRequest(m_oDataAccess));

@@ -828,6 +828,32 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void ReceivingByLineShowsAScannedOrderReadyForItsLinesAndRefusesOneNotApproved()
+        {
+            m_oData.PurchaseOrders.Add("PO-77", new PurchaseOrderInfo { PurchaseOrderNumber = "PO-77", Status = PurchasedPartStatusEnum.Approved, VendorName = "Acme Glass",
+                PurchasedParts = new List<PurchasedPartInfo> { new PurchasedPartInfo { PurchasedPartsGroupsID = 4, PartCode = "IG-3040", Quantity = 6, PurchaseUoM = "EA", IsStock = true } } });
+            m_oData.PurchaseOrders.Add("PO-78", new PurchaseOrderInfo { PurchaseOrderNumber = "PO-78", Status = PurchasedPartStatusEnum.NotApproved });
+
+            using (Form receive = (Form)m_oWindow.OpenScreen("Bar Coding/Receive Parts By Line"))
+            {
+                Action<string> scan = code =>
+                {
+                    foreach (char c in code + "\r")
+                        typeof(Control).GetMethod("OnKeyPress", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(receive, new object[] { new KeyPressEventArgs(c) });
+                };
+
+                scan("PO-77");
+                Assert.Equal("Scan Line#", Find<Label>(receive, "lblFormStatus").Text);
+                Assert.Equal(Color.Green, Find<Panel>(receive, "panelFormStatus").BackColor);
+
+                receive.Controls.Find("btnNewPO", true).OfType<Button>().Single().PerformClick();
+                scan("PO-78");
+                Assert.Equal("PO is not approved and can not be received", Find<Label>(receive, "lblFormStatus").Text);
+                Assert.Equal(Color.Red, Find<Panel>(receive, "panelFormStatus").BackColor);
+            }
+        }
+
+        [Fact]
         public void AWorkOrderScannedOntoItsShipmentIsLoadedOnceAndOneNotPlannedOrMalformedIsRefused()
         {
             m_oData.ShipmentWorkOrders.Rows.Add(501, "1001 1 of 2", "", Guid.NewGuid(), 0, 0, 0);
