@@ -21,6 +21,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 case "TaxExemptDisplayName": TaxExemptDisplayName = sValue; break;
                 case "MyFavoritesNameSingular": MyFavoritesNameSingular = sValue; break;
                 case "ShowAssemblyDescription": ShowAssemblyDescription = bValue; break;
+                case "ShowAggregateQuoteStatuses": ShowAggregateQuoteStatuses = bValue; break;
                 default: ProcessConfiguratorSetting(Name, sValue, bValue); break;
             }
         }
