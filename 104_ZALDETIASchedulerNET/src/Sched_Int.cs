@@ -510,8 +510,9 @@ namespace ZALDETIA.SchedulerNET
         ManageContainerStickers = ContainerLabel,
         InternalContainerReport = InternalContainer,
         ExternalContainerReport = ExternalContainer,
-        // 082's AddSchedule fetches the schedule's paperwork and cut list reports under this type.
-        PaperworkOnly,
+        // 082's AddSchedule fetches the schedule's paperwork and cut list reports under this type
+        // (numbered past the others: after the aliases above it would have repeated WhoUsesProfile).
+        PaperworkOnly = 51,
         // 283's tracking window offers an assembly's paperwork reports under this type.
         AssemblyPaperwork,
     }

@@ -511,8 +511,7 @@ namespace WeltaRia
         Rectangle_With_Radius_Top_Corners,
         Rectangle_with_Triangle,
         RectangleWithDoubleRoundedCorner,
-        DORectangleProfile = Rectangular,  // the rectangle's daylight opening, as 223's gothic drawing names the shape its filtering takes as Rectangle
-        Rectangle = Rectangular,  // the product database's name of the one value; declared last, so that Mono prints it
+        Rectangle = Rectangular,  // the product database's name of the one value; declared here and DORectangleProfile at the end, so that Mono prints it
         RectDoubleSlider = RectangleWithDoubleRoundedCorner + 2,  // the numbers after it stay
         RectLeft_Isoceles_Triangle,
         RectLeft_Isoceles_Triangle_CutCorner,
@@ -1513,6 +1512,7 @@ namespace WeltaRia
         SunburstArchedHexagonOverlay,
         SunburstExactRightTriangle,
         SunburstExactRightTriangle2,
-        RectangleSunburstOnSill
+        RectangleSunburstOnSill,
+        DORectangleProfile = Rectangular  // the rectangle's daylight opening, as 223's gothic drawing names the shape its filtering takes as Rectangle
     }
 }

@@ -6,7 +6,7 @@ namespace TenTec.Windows.iGridLib
     {
         MiddleCenter,
         MiddleLeft,
-        MiddleRight,
-        BottomCenter
+        BottomCenter,
+        MiddleRight
     }
 }
