@@ -728,8 +728,8 @@ namespace ZALDETIA.SchedulerNET
                                         {
                                             POApprovalOrUnapprovalMail(
                                                this.m_oPurchaseOrder.CreatedByUserID,
-                                               string.Format(Resources.Strings.POApprovedOrUnApprovedEmailSubject, this.m_oPurchaseOrder.PurchaseOrderNumber),
-                                               string.Format(Resources.Strings.POApprovedOrUnApprovedEmailMessage, m_oPurchaseOrder.PurchaseOrderNumber));
+                                               string.Format(Strings.POApprovedOrUnApprovedEmailSubject, this.m_oPurchaseOrder.PurchaseOrderNumber),
+                                               string.Format(Strings.POApprovedOrUnApprovedEmailMessage, m_oPurchaseOrder.PurchaseOrderNumber));
                                         }
                                     }
                                     SetReadOnlyPOApprovalControls();

@@ -164,11 +164,11 @@ namespace ZALDETIA.SchedulerNET
                 // control took the lock and should release it.
                 if (m_iLockID == 0)
                 {
-                    ZALDETIA.SchedulerNET.Data.LockInfo oLI = ZALDETIA.SchedulerNET.Data.IxraRa.RequestLock(m_oDA.SchedulerConfiguration, m_oAppObject.User.UserID, "CalnoVio", ZALDETIA.SchedulerNET.Data.MasterTables.PurchaseOrders, m_oPurchaseOrder.PurchaseOrderID, true, false, false);
+                    ZALDETIA.SchedulerNET.Data.LockInfo oLI = ZALDETIA.SchedulerNET.Data.IxraRa.RequestLock(m_oDA.SchedulerConfiguration, m_oAppObject.User.UserID.ToString(), "CalnoVio", ZALDETIA.SchedulerNET.Data.MasterTables.PurchaseOrder, m_oPurchaseOrder.PurchaseOrderID.ToString(), true, false, false);
                     if (oLI != null)
                     {
                         m_UnlockOnClose = true;
-                        m_iLockID = oLI.LockID;
+                        m_iLockID = Convert.ToInt32(oLI.LockID);
                     }
                 }
                 // Printing, faxing and vendor EDI become available only once the order has been

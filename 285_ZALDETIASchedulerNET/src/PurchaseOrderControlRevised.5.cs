@@ -223,7 +223,7 @@ namespace ZALDETIA.SchedulerNET
             if (m_oDA.SchedulerConfiguration != null)
             {
                 oValid = IxraRa.GetExistingLockID(
-                    m_oDA.SchedulerConfiguration, "CalnoVio", MasterTables.PurchaseOrderTable, m_oPurchaseOrder.PurchaseOrderID).CompareTo(m_iLockID.ToString()) == 0;
+                    m_oDA.SchedulerConfiguration, "CalnoVio", MasterTables.PurchaseOrder, m_oPurchaseOrder.PurchaseOrderID.ToString()).CompareTo(m_iLockID.ToString()) == 0;
             }
 
             return oValid;
@@ -434,7 +434,7 @@ namespace ZALDETIA.SchedulerNET
             // m_UnlockOnClose shows.
             if (m_UnlockOnClose)
             {
-                IxraRa.ReleaseLock(m_oDA.SchedulerConfiguration.FENMEROConnectionString, m_iLockID);
+                IxraRa.ReleaseLock(m_oDA.SchedulerConfiguration.FENMEROConnectionString, m_iLockID.ToString(), m_oDA.SchedulerConfiguration.UseFENMEROSchema);
             }
         }
 

@@ -143,7 +143,7 @@ namespace ZALDETIA.SchedulerNET
                 //tip text would not update so had to check below for user name is entered then add the string text to tip
                 if (!string.IsNullOrEmpty(m_oPurchaseOrder.ApprovalUsername))
                 {
-                    toolTip1.SetToolTip(chkPOApproval, ZALDETIA.SchedulerNET.Resources.Strings.POApprovalTooltip + (m_oPurchaseOrder.ApprovalUsername) + " (" + (now.HasValue ? now.Value.ToString("MM/dd/yyyy") : string.Empty) + ").");
+                    toolTip1.SetToolTip(chkPOApproval, Strings.POApprovalTooltip + (m_oPurchaseOrder.ApprovalUsername) + " (" + (now.HasValue ? now.Value.ToString("MM/dd/yyyy") : string.Empty) + ").");
                 }
                 m_bUnapprovedStatusFlag = true;
             }
@@ -647,7 +647,7 @@ namespace ZALDETIA.SchedulerNET
 				if (Convert.ToDecimal(poApprovalAmount) >= maxUserApprovalAmount)
 				{
 					// if yes - > issue warning and leave unapproved for higher approval
-					ZALDETIABox.Show(ZALDETIA.SchedulerNET.Resources.Strings.POApprovalWarningMessage, "Warning", MessageBoxButtons.OK);
+					ZALDETIABox.Show(Strings.POApprovalWarningMessage, "Warning", MessageBoxButtons.OK);
 					m_oPurchaseOrder.Status = PurchasedPartStatusEnum.Pending;
 					m_oPurchaseOrder.AwaitingApproval = !chkPOApproval.Checked;
 					if (!chkPOApproval.Checked)
@@ -655,8 +655,8 @@ namespace ZALDETIA.SchedulerNET
 						m_bUnapprovedStatusFlag = false;
 					}
 					// notify higher users about the situation
-					POApprovalOrUnapprovalMail((Guid?)null, String.Format(ZALDETIA.SchedulerNET.Resources.Strings.POApprovalEmailSubject, m_oPurchaseOrder.PurchaseOrderNumber),
-		String.Format(ZALDETIA.SchedulerNET.Resources.Strings.POApprovalEmailMessage, m_oPurchaseOrder.PurchaseOrderNumber));
+					POApprovalOrUnapprovalMail((Guid?)null, String.Format(Strings.POApprovalEmailSubject, m_oPurchaseOrder.PurchaseOrderNumber),
+		String.Format(Strings.POApprovalEmailMessage, m_oPurchaseOrder.PurchaseOrderNumber));
 				}
 				else
 				{

@@ -760,7 +760,7 @@ public class frmPurchasedPart : Form
             List<string> errors = new List<string>();
             // Reorder limits are checked only when the ordered quantity is editable. A locked
             // quantity is never re-validated here.
-            PurchaseOrderControlRevised.CheckMinMaxFixedQuantitiesForPurchasedPartLine(Convert.ToDouble(nudOrderQuantity.Value), m_oPurchasedPartsGroup, warnings, errors, null, m_oDA, 0, 0, m_oPurchaseOrderControlRevised.m_bCanOverrideMinReorderQuantity, m_oPurchaseOrderControlRevised.m_bOverrideFixedReorderQuantity, m_oPurchaseOrderControlRevised.m_bCannotExceedMaxOrderQuantity, m_oVendorPartLoc, addUserToMessage: false);
+            PurchaseOrderControlRevised.CheckMinMaxFixedQuantitiesForPurchasedPartLine(Convert.ToDouble(nudOrderQuantity.Value), m_oPurchasedPartsGroup, warnings, errors, null, m_oDA, 0, 0, m_oPurchaseOrderControlRevised.m_bCanOverrideMinReorderQuantity, m_oPurchaseOrderControlRevised.m_bOverrideFixedReorderQuantity, m_oPurchaseOrderControlRevised.m_bCannotExceedMaxOrderQuantity, m_oVendorPartLoc, false);
             string partsLineValidationMessage = PurchaseOrderControlRevised.GetPartsLineValidationMessage(warnings, errors);
             if (!string.IsNullOrEmpty(partsLineValidationMessage))
             {

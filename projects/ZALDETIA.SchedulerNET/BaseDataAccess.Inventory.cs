@@ -288,16 +288,36 @@ namespace ZALDETIA.SchedulerNET
             return Query("GetPurchaseOrderForPart", "@WorkOrderID", WorkOrderID, "@Status", Status, "@PartSequenceID", PartSequenceID);
         }
 
-        public virtual ZALDETIA.InventoryManager.PurchaseOrder LoadPurchaseOrder(int PurchaseOrderID, bool LoadLines)
+        /// <summary>The order (the revised purchasing model every caller reads: 285's editor, 117's form, 082's search and
+        /// print list, 229's lot editor) and, asked for, its lines (the procedure's second table).</summary>
+        public virtual TormeVex.Purchasing.PurchaseOrder LoadPurchaseOrder(int PurchaseOrderID, bool LoadLines)
         {
-            DataTable table = Query("LoadPurchaseOrder", "@PurchaseOrderID", PurchaseOrderID, "@LoadLines", LoadLines);
-            return table.Rows.Count == 0 ? null : FillObject<ZALDETIA.InventoryManager.PurchaseOrder>(table.Rows[0]);
+            DataSet set = QuerySet("LoadPurchaseOrder", "@PurchaseOrderID", PurchaseOrderID, "@LoadLines", LoadLines);
+            if (set.Tables.Count == 0 || set.Tables[0].Rows.Count == 0)
+                return null;
+            TormeVex.Purchasing.PurchaseOrder order = FillObject<TormeVex.Purchasing.PurchaseOrder>(set.Tables[0].Rows[0]);
+            if (LoadLines && set.Tables.Count > 1)
+                order.PurchasedPartsGroups = FillList<TormeVex.Purchasing.PurchasedPartsGroup>(set.Tables[1]);
+            return order;
         }
 
-        public virtual void SavePurchaseOrder(ZALDETIA.InventoryManager.PurchaseOrder PurchaseOrder, bool SaveLines)
+        /// <summary>Saves the order's header and lines; a new order takes the ID the procedure returns.</summary>
+        public virtual void SavePurchaseOrder(TormeVex.Purchasing.PurchaseOrder PurchaseOrder, bool InternalRequisition)
         {
-            Execute("SavePurchaseOrder", "@PurchaseOrderID", PurchaseOrder.PurchaseOrderID, "@PONumber", PurchaseOrder.PONumber,
-                "@VendorID", PurchaseOrder.VendorID, "@SaveLines", SaveLines);
+            DataTable table = Query("SavePurchaseOrder", "@PurchaseOrderID", PurchaseOrder.PurchaseOrderID, "@VendorID", PurchaseOrder.VendorID,
+                "@ShippingAddressID", PurchaseOrder.ShippingAddressID, "@ShippingMethod", PurchaseOrder.ShippingMethod,
+                "@FreeOnBoardID", PurchaseOrder.FreeOnBoardID, "@ShippingCost", PurchaseOrder.ShippingCost, "@CurrencyID", PurchaseOrder.CurrencyID,
+                "@Status", (int)PurchaseOrder.Status, "@PurchaseDate", PurchaseOrder.PurchaseDate, "@ExpectedDate", PurchaseOrder.ExpectedDate,
+                "@VendorInvoiceNumber", PurchaseOrder.VendorInvoiceNumber, "@Comment", PurchaseOrder.Comment, "@IsOutstanding", PurchaseOrder.IsOutstanding,
+                "@VendorShipmentID", PurchaseOrder.VendorShipmentID, "@InternalRequisition", InternalRequisition);
+            if (table.Rows.Count > 0 && PurchaseOrder.PurchaseOrderID == 0)
+                PurchaseOrder.PurchaseOrderID = Convert.ToInt32(table.Rows[0][0]);
+            foreach (TormeVex.Purchasing.PurchasedPartsGroup line in PurchaseOrder.PurchasedPartsGroups)
+            {
+                Execute("SavePurchasedPartsGroup", "@PurchaseOrderID", PurchaseOrder.PurchaseOrderID, "@PurchasedPartsGroupID", line.PurchasedPartsGroupID,
+                    "@ItemMasterID", line.ItemMasterID, "@PartOrder", line.PartOrder, "@Quantity", line.Quantity, "@BaseCost", line.BaseCost,
+                    "@Status", (int)line.Status, "@Comment", line.Comment);
+            }
         }
         #endregion
 

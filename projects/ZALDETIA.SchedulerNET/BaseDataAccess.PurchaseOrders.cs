@@ -140,7 +140,7 @@ namespace ZALDETIA.SchedulerNET
             return GetAllActiveReportsIncludingSubReports();
         }
 
-        public virtual bool IsItemMasterLotControlled(int ItemMasterID, SqlConnection Connection)
+        public virtual bool IsItemMasterLotControlled(int ItemMasterID, SqlConnection Connection = null)
         {
             return Convert.ToBoolean(ScalarOn(Connection, "IsItemMasterLotControlled", "@ItemMasterID", ItemMasterID) ?? false);
         }
@@ -209,5 +209,207 @@ namespace ZALDETIA.SchedulerNET
             List<VendorPart> parts = FillList<VendorPart>(Query("GetVendorPartLocation", "@ItemMasterID", ItemMasterID, "@BranchID", BranchID, "@VendorID", VendorID));
             return parts.Count > 0 ? parts[0] : null;
         }
+
+        #region The purchase order editor's calls (285's PurchaseOrderControlRevised)
+        /// <summary>The vendors that supply the item master to the branch (0, 0: every vendor).</summary>
+        public virtual List<TormeVex.Purchasing.POVendor> GetVendors(int ItemMasterID, int BranchID)
+        {
+            return FillList<TormeVex.Purchasing.POVendor>(Query("GetPurchaseOrderVendors", "@ItemMasterID", ItemMasterID, "@BranchID", BranchID));
+        }
+
+        /// <summary>The branches the item master is stocked at (0: every branch).</summary>
+        public virtual List<TormeVex.Purchasing.POBranch> GetBranches(int ItemMasterID)
+        {
+            return FillList<TormeVex.Purchasing.POBranch>(Query("GetPurchaseOrderBranches", "@ItemMasterID", ItemMasterID));
+        }
+
+        /// <summary>The currencies (soft-deleted ones too, asked for); DefaultCurrencyID is set to the default one.</summary>
+        public virtual Dictionary<int, string> GetCurrencies(ref int DefaultCurrencyID, bool IncludeSoftDeleted)
+        {
+            Dictionary<int, string> currencies = new Dictionary<int, string>();
+            foreach (DataRow row in Query("GetCurrencies", "@IncludeSoftDeleted", IncludeSoftDeleted).Rows)
+            {
+                currencies[Convert.ToInt32(row["CurrencyID"])] = row["Name"].ToString();
+                if (row.Table.Columns.Contains("IsDefault") && Convert.ToBoolean(row["IsDefault"]))
+                    DefaultCurrencyID = Convert.ToInt32(row["CurrencyID"]);
+            }
+            return currencies;
+        }
+
+        /// <summary>The units the item master can be ordered in, each with its factor to the purchase unit handed in.</summary>
+        public virtual Dictionary<string, double> GetUnitOfMeasureConversionFactors(int ItemMasterID, string PurchaseUoM, double ConversionFactor)
+        {
+            Dictionary<string, double> units = new Dictionary<string, double>();
+            if (!string.IsNullOrEmpty(PurchaseUoM))
+                units[PurchaseUoM] = ConversionFactor;
+            foreach (DataRow row in GetUnitsOfMeasureForItemMaster(ItemMasterID, false, null).Rows)
+                units[row["Unit"].ToString()] = Convert.ToDouble(row["ConversionFactor"]);
+            return units;
+        }
+
+        public virtual void GetOrderPartViewItems(IView View, int ItemMasterID, int PurchasedPartsGroupID)
+        {
+            FillViewItems(View, Query("GetOrderPartViewItems", "@ItemMasterID", ItemMasterID, "@PurchasedPartsGroupID", PurchasedPartsGroupID));
+        }
+
+        /// <summary>Fills the view with the fields of one special order part (its part and part sequence) for the vendor and branch.</summary>
+        public virtual void GetSpecialOrderPartViewItems(IView View, List<int> Fields, object Paging, int PartID, int PartSequenceID, int VendorID, int BranchID, bool ForPurchaseOrder)
+        {
+            GetSpecialOrderPartViewItems(View, Fields, Paging, new List<Tuple<int, int>> { Tuple.Create(PartID, PartSequenceID) }, VendorID, BranchID, ForPurchaseOrder);
+        }
+
+        public virtual List<TormeVex.Purchasing.PurchaseOrder> GetPurchaseOrdersForVendorShipmentID(int VendorShipmentID)
+        {
+            return FillList<TormeVex.Purchasing.PurchaseOrder>(Query("GetPurchaseOrdersForVendorShipmentID", "@VendorShipmentID", VendorShipmentID));
+        }
+
+        public virtual int AddVendorShipment(int VendorID, string Name)
+        {
+            return Convert.ToInt32(Query("AddVendorShipment", "@VendorID", VendorID, "@Name", Name).Rows[0][0]);
+        }
+
+        /// <summary>The vendor's shipments not yet received, to choose one for an order.</summary>
+        public virtual DataTable GetNonReceivedVendorShipmentsForVendor(int VendorID)
+        {
+            return Query("GetNonReceivedVendorShipmentsForVendor", "@VendorID", VendorID);
+        }
+
+        public virtual List<TormeVex.Purchasing.LandedCost> GetLandedCostsForVendorShipment(int VendorShipmentID)
+        {
+            return FillList<TormeVex.Purchasing.LandedCost>(Query("GetLandedCostsForVendorShipment", "@VendorShipmentID", VendorShipmentID));
+        }
+
+        public virtual List<TormeVex.Purchasing.VendorDiscount> GetVendorDiscountsForVendorShipment(int VendorShipmentID, int ExcludedPurchaseOrderID)
+        {
+            return FillList<TormeVex.Purchasing.VendorDiscount>(Query("GetVendorDiscountsForVendorShipment", "@VendorShipmentID", VendorShipmentID,
+                "@ExcludedPurchaseOrderID", ExcludedPurchaseOrderID));
+        }
+
+        public virtual void SaveLandedCosts(TormeVex.Purchasing.LandedCostList LandedCosts, int PurchaseOrderID)
+        {
+            Execute("DeleteLandedCostsForPurchaseOrder", "@PurchaseOrderID", PurchaseOrderID);
+            foreach (TormeVex.Purchasing.LandedCost cost in LandedCosts)
+                Execute("SaveLandedCost", "@PurchaseOrderID", PurchaseOrderID, "@Name", cost.Name, "@CalculatedCost", cost.CalculatedCost);
+        }
+
+        public virtual void SaveVendorDiscountsForPurchaseOrder(TormeVex.Purchasing.VendorDiscountList Discounts, int PurchaseOrderID)
+        {
+            Execute("DeleteVendorDiscountsForPurchaseOrder", "@PurchaseOrderID", PurchaseOrderID);
+            foreach (TormeVex.Purchasing.VendorDiscount discount in Discounts)
+                Execute("SaveVendorDiscount", "@PurchaseOrderID", PurchaseOrderID, "@Name", discount.Name, "@CalculatedAmount", discount.CalculatedAmount);
+        }
+
+        public virtual List<POVariance> GetVariance(int PurchaseOrderID)
+        {
+            return FillList<POVariance>(Query("GetPurchaseOrderVariance", "@PurchaseOrderID", PurchaseOrderID));
+        }
+
+        public virtual void SaveVariance(List<POVariance> Variances)
+        {
+            foreach (POVariance variance in Variances)
+                Execute("SavePurchaseOrderVariance", "@PurchasedPartID", variance.PurchasedPartID, "@QtyOrdered", variance.QtyOrdered,
+                    "@QtyVariance", variance.QtyVariance, "@VarianceTypeID", variance.Variance == null ? 0 : variance.Variance.VarianceTypeID);
+        }
+
+        /// <summary>False with the message when a line's received quantity passes the receiving threshold.</summary>
+        public virtual bool ValidatePurchaseOrderReceivingThresholds(TormeVex.Purchasing.PurchaseOrder PurchaseOrder, ref string Message)
+        {
+            DataTable table = Query("ValidatePurchaseOrderReceivingThresholds", "@PurchaseOrderID", PurchaseOrder.PurchaseOrderID);
+            if (table.Rows.Count == 0)
+                return true;
+            Message = string.Join(Environment.NewLine, table.Rows.Cast<DataRow>().Select(r => r[0].ToString()));
+            return false;
+        }
+
+        public virtual bool HasObsoletePart(int ItemMasterID)
+        {
+            return Convert.ToBoolean(Query("HasObsoletePart", "@ItemMasterID", ItemMasterID).Rows[0][0]);
+        }
+
+        public virtual string GetGLAccountNumber(int ItemMasterID, string BranchName)
+        {
+            DataTable table = Query("GetGLAccountNumber", "@ItemMasterID", ItemMasterID, "@BranchName", BranchName);
+            return table.Rows.Count == 0 ? string.Empty : table.Rows[0][0].ToString();
+        }
+
+        public virtual void GetSalesOrderNumberAndLineNumberForWorkOrderNumber(string WorkOrderNumber, out string SalesOrderNumber, out string SalesOrderLineNumber)
+        {
+            DataTable table = Query("GetSalesOrderNumberAndLineNumberForWorkOrderNumber", "@WorkOrderNumber", WorkOrderNumber);
+            SalesOrderNumber = table.Rows.Count == 0 ? string.Empty : table.Rows[0][0].ToString();
+            SalesOrderLineNumber = table.Rows.Count == 0 ? string.Empty : table.Rows[0][1].ToString();
+        }
+
+        public virtual string GetWorkOrderNumberGivenPartSequence(int PartSequenceID)
+        {
+            DataTable table = Query("GetWorkOrderNumberGivenPartSequence", "@PartSequenceID", PartSequenceID);
+            return table.Rows.Count == 0 ? string.Empty : table.Rows[0][0].ToString();
+        }
+
+        public virtual int GetAssemblyIDGivenPartSequenceNumber(int PartSequenceID)
+        {
+            DataTable table = Query("GetAssemblyIDGivenPartSequenceNumber", "@PartSequenceID", PartSequenceID);
+            return table.Rows.Count == 0 ? 0 : Convert.ToInt32(table.Rows[0][0]);
+        }
+
+        public virtual DataTable GetAssemblyInstructions(int AssemblyID)
+        {
+            return Query("GetAssemblyInstructions", "@AssemblyID", AssemblyID);
+        }
+
+        public virtual DataTable GetPartInstructions(int PartID)
+        {
+            return Query("GetPartInstructions", "@PartID", PartID);
+        }
+
+        /// <summary>The vendor all the special order lines' line items were quoted with, or -1 when they differ.</summary>
+        public virtual int GetCommonVendorIDForLineItems(List<Guid> LineItemIDs)
+        {
+            DataTable table = Query("GetCommonVendorIDForLineItems", "@LineItemIDs", string.Join(",", LineItemIDs));
+            return table.Rows.Count == 1 ? Convert.ToInt32(table.Rows[0][0]) : -1;
+        }
+
+        public virtual List<TormeVex.Purchasing.POApprovalTier> GetPOApprovalTierForUser(Guid? UserID)
+        {
+            return FillList<TormeVex.Purchasing.POApprovalTier>(Query("GetPOApprovalTierForUser", "@UserID", UserID));
+        }
+
+        /// <summary>The e-mail addresses of the users whose approval tier covers the amount, above the user.</summary>
+        public virtual List<string> GetAllHigherUsersEmail(Guid? UserID, double Amount)
+        {
+            return Query("GetAllHigherUsersEmail", "@UserID", UserID, "@Amount", Amount).Rows.Cast<DataRow>().Select(r => r[0].ToString()).ToList();
+        }
+
+        public virtual DataTable GetLineItemIDByPartSequenceID(List<int> PartSequenceIDs)
+        {
+            return Query("GetLineItemIDByPartSequenceID", "@PartSequenceIDs", string.Join(",", PartSequenceIDs));
+        }
+
+        /// <summary>The image layer rules saved for exported drawings (empty: none).</summary>
+        public virtual string LoadImageLayer()
+        {
+            DataTable table = Query("LoadImageLayer");
+            return table.Rows.Count == 0 ? string.Empty : table.Rows[0][0].ToString();
+        }
+
+        /// <summary>The work order the line item was made for.</summary>
+        public virtual TormeVex.Scheduling.WorkOrder GetOriginalOrder(Guid LineItemID)
+        {
+            DataTable table = Query("GetOriginalOrder", "@LineItemID", LineItemID);
+            return table.Rows.Count == 0 ? null : FillObject<TormeVex.Scheduling.WorkOrder>(table.Rows[0]);
+        }
+
+        /// <summary>The saved drawing (primes) of the line item, from the image source asked for.</summary>
+        public virtual System.IO.Stream GetPrimeStreamForWorkOrder(Guid LineItemID, ViewImagePullFrom PullFrom)
+        {
+            DataTable table = Query("GetPrimeStreamForWorkOrder", "@LineItemID", LineItemID, "@PullFrom", (int)PullFrom);
+            return table.Rows.Count == 0 || table.Rows[0][0] == DBNull.Value ? null : new System.IO.MemoryStream((byte[])table.Rows[0][0]);
+        }
+
+        /// <summary>The database server's date and time (lots are dated by it, not by the client's clock).</summary>
+        public virtual DateTime GetServerDate()
+        {
+            return Convert.ToDateTime(Query("GetServerDate").Rows[0][0]);
+        }
+        #endregion
     }
 }

@@ -168,6 +168,9 @@ namespace TormeVex.Purchasing
     /// <summary>A purchase order's landed costs, bound to the landed cost grid.</summary>
     public class LandedCostList : BindingList<LandedCost>
     {
+        /// <summary>The line 285's line editor (frmPurchasedPart) has open, while it is open; else null.</summary>
+        public PurchasedPartsGroup CurrentPurchasedPartsGroup { get; set; }
+
         public LandedCostList Clone()
         {
             LandedCostList clone = new LandedCostList();

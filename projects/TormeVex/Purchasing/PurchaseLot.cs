@@ -29,7 +29,7 @@ namespace TormeVex.Purchasing
         public DateTime ReceivedDateTime { get; set; }
         public double DisplayedReceivedQuantity { get; set; }
         public string DisplayedReceivedUnit { get; set; } = string.Empty;
-        public int DisplayedReceivedUnitID { get; set; }
+        public int? DisplayedReceivedUnitID { get; set; }
         public double DisplayedReceivedUnitConversionFactor { get; set; } = 1;
         public decimal StockQuantity { get; set; }
         public decimal StockQuantityUsed { get; set; }

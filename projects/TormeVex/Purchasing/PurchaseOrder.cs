@@ -45,7 +45,7 @@ namespace TormeVex.Purchasing
         public Guid? ApprovalUserID { get; set; }
         public string ApprovalUsername { get; set; }
         public DateTime? ApprovalDate { get; set; }
-        public bool AwaitingAcceptance { get; set; }
+        public bool? AwaitingAcceptance { get; set; }
         public Guid? AcceptedReceptionsUserID { get; set; }
         public string AcceptedReceptionsUserName { get; set; }
 

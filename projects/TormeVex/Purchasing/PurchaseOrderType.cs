@@ -12,6 +12,9 @@ namespace TormeVex.Purchasing
         SpecialOrder,
         SpecialPartsOrder,
         Stock,
-        Vendor
+        Vendor,
+        // 285's purchase order editor types lines and orders made from the item master, and orders of a unit's parts.
+        ItemMaster,
+        Unit
     }
 }

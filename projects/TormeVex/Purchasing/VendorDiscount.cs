@@ -139,6 +139,9 @@ namespace TormeVex.Purchasing
     /// <summary>A purchase order's discounts, bound to the discount grid.</summary>
     public class VendorDiscountList : BindingList<VendorDiscount>
     {
+        /// <summary>The line 285's line editor (frmPurchasedPart) has open, while it is open; else null.</summary>
+        public PurchasedPartsGroup CurrentPurchasedPartsGroup { get; set; }
+
         public VendorDiscountList Clone()
         {
             VendorDiscountList clone = new VendorDiscountList();

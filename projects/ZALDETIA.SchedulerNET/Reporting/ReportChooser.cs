@@ -52,6 +52,12 @@ namespace ZALDETIA.SchedulerNET
             }
         }
 
+        /// <summary>Whether the reports were printed (285's purchase order editor marks the order sent unless printing does not count as sending).</summary>
+        public bool IsPrinted { get; private set; }
+
+        /// <summary>Whether a report was only viewed, neither printed nor faxed.</summary>
+        public bool IsViewed { get; private set; }
+
         private void AddButton(string Caption, EventHandler Click)
         {
             Button button = new Button { Text = Caption, AutoSize = true };
@@ -72,6 +78,8 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Prints the checked reports (every report when All) through the PrintReports handlers.</summary>
         public void printReports(bool All)
         {
+            IsPrinted = true;
+            IsViewed = false;
             ArrayList reports = Chosen(All);
             if (reports.Count > 0 && PrintReports != null)
                 PrintReports(reports);
@@ -80,6 +88,7 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Faxes the checked reports (every report when All) through the FaxReports handlers.</summary>
         public void faxReports(bool All)
         {
+            IsViewed = false;
             ArrayList reports = Chosen(All);
             if (reports.Count > 0 && FaxReports != null)
                 FaxReports(reports);
@@ -88,6 +97,7 @@ namespace ZALDETIA.SchedulerNET
         private void ViewSelected()
         {
             ReportItem item = lstReports.SelectedItem as ReportItem;
+            IsViewed = IsViewed || item != null;
             if (item != null && ViewReport != null)
                 ViewReport(item.Report);
             if (item != null && ViewReportObject != null)

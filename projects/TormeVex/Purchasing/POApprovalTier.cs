@@ -1,0 +1,10 @@
+namespace TormeVex.Purchasing
+{
+    /// <summary>Written from its callers (285's purchase order editor); in no part. An approval tier of a user: the largest
+    /// order total the user may approve.</summary>
+    public class POApprovalTier
+    {
+        public int POApprovalTierID { get; set; }
+        public decimal ApprovalTierAmount { get; set; }
+    }
+}

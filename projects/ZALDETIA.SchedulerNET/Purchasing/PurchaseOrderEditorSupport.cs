@@ -1,0 +1,136 @@
+// Written from their callers (285's purchase order editor, PurchaseOrderControlRevised); in no part: the enum display names of its status list, its vendor shipment chooser and its line validation
+// messages dialog, and the Decralite image setting it reads.
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Data;
+using System.Drawing;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+
+namespace ZALDETIA.SchedulerNET
+{
+    public partial class SchedulerConfiguration
+    {
+        /// <summary>Whether saving a unit purchase order offers to write its Decralite image files; the configuration file holds no such setting, so off.</summary>
+        public bool PODecraliteImage { get; set; }
+    }
+
+    /// <summary>
+    /// An enum value's display text: its Description attribute where it has one, else its name.
+    /// </summary>
+    [AttributeUsage(AttributeTargets.Field)]
+    public class EnumDescriptionAttribute : Attribute
+    {
+        public EnumDescriptionAttribute(string Description)
+        {
+            this.Description = Description;
+        }
+
+        public string Description { get; }
+
+        public static string ToDescriptionString(Enum Value)
+        {
+            FieldInfo field = Value.GetType().GetField(Value.ToString());
+            if (field == null)
+                return Value.ToString();
+            EnumDescriptionAttribute own = field.GetCustomAttribute<EnumDescriptionAttribute>();
+            if (own != null)
+                return own.Description;
+            DescriptionAttribute description = field.GetCustomAttribute<DescriptionAttribute>();
+            return description != null ? description.Description : Value.ToString();
+        }
+
+        /// <summary>The value whose display text is the one handed in.</summary>
+        public static T GetValueFromDescription<T>(string Description)
+        {
+            foreach (Enum value in Enum.GetValues(typeof(T)))
+            {
+                if (ToDescriptionString(value) == Description)
+                    return (T)(object)value;
+            }
+            throw new ArgumentException("No " + typeof(T).Name + " is shown as " + Description + ".");
+        }
+    }
+
+    /// <summary>
+    /// Lists the vendor's shipments not yet received; the one picked (or a new name typed) is the order's shipment.
+    /// </summary>
+    public class FormChooseVendorShipment : Form
+    {
+        private readonly TextBox txtName = new TextBox { Dock = DockStyle.Top };
+        private readonly DataGridView dgvShipments = new DataGridView
+        {
+            Dock = DockStyle.Fill, ReadOnly = true, AllowUserToAddRows = false, AllowUserToDeleteRows = false,
+            SelectionMode = DataGridViewSelectionMode.FullRowSelect, MultiSelect = false, RowHeadersVisible = false,
+            AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+        };
+
+        public FormChooseVendorShipment()
+        {
+            Size = new Size(460, 340);
+            StartPosition = FormStartPosition.CenterParent;
+            Button ok = new Button { Text = "OK", DialogResult = DialogResult.OK };
+            Button cancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel };
+            FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, Height = 34 };
+            buttons.Controls.Add(cancel);
+            buttons.Controls.Add(ok);
+            Controls.Add(dgvShipments);
+            Controls.Add(txtName);
+            Controls.Add(buttons);
+            AcceptButton = ok;
+            CancelButton = cancel;
+            dgvShipments.SelectionChanged += (s, e) =>
+            {
+                if (dgvShipments.CurrentRow != null && dgvShipments.Columns.Contains("Name"))
+                    txtName.Text = Convert.ToString(dgvShipments.CurrentRow.Cells["Name"].Value);
+            };
+            dgvShipments.CellDoubleClick += (s, e) => { if (e.RowIndex >= 0) DialogResult = DialogResult.OK; };
+        }
+
+        public void Initialize(string VendorShipmentName, string VendorName, DataTable Shipments, Icon Icon, Color AlternateRowColor)
+        {
+            Text = "Vendor Shipments - " + VendorName;
+            if (Icon != null)
+                this.Icon = Icon;
+            dgvShipments.AlternatingRowsDefaultCellStyle.BackColor = AlternateRowColor;
+            dgvShipments.DataSource = Shipments;
+            txtName.Text = VendorShipmentName;
+        }
+
+        /// <summary>The shipment's name as chosen or typed.</summary>
+        public string VendorShipmentName
+        {
+            get { return txtName.Text.Trim(); }
+        }
+    }
+
+    /// <summary>
+    /// Shows the line checks' warnings and errors before a save: with errors only Cancel is offered; with warnings
+    /// only, OK goes on with the save.
+    /// </summary>
+    public class FormDisplayPurchasedPartValidationMessages : Form
+    {
+        public FormDisplayPurchasedPartValidationMessages(List<string> WarningMessages, List<string> ErrorMessages, Icon Icon,
+            SchedulerConfiguration Configuration, bool AllowContinue)
+        {
+            Text = "Purchase Order";
+            if (Icon != null)
+                this.Icon = Icon;
+            Size = new Size(520, 360);
+            StartPosition = FormStartPosition.CenterParent;
+            TextBox txtMessages = new TextBox { Dock = DockStyle.Fill, Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Vertical };
+            txtMessages.Text = PurchaseOrderControlRevised.GetPartsLineValidationMessage(WarningMessages, ErrorMessages);
+            Button ok = new Button { Text = "OK", DialogResult = DialogResult.OK, Enabled = AllowContinue && ErrorMessages.Count == 0 };
+            Button cancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel };
+            FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, Height = 34 };
+            buttons.Controls.Add(cancel);
+            buttons.Controls.Add(ok);
+            Controls.Add(txtMessages);
+            Controls.Add(buttons);
+            AcceptButton = ok;
+            CancelButton = cancel;
+        }
+    }
+}
