@@ -410,6 +410,50 @@ namespace ZALDETIA.SchedulerNET
         {
             return Convert.ToDateTime(Query("GetServerDate").Rows[0][0]);
         }
+
+        /// <summary>One new stock line per inventory item picked (117's part search), in its purchase unit; the quantity is the
+        /// item's shortfall below its reorder point, at least its minimum reorder quantity, unless AllowZeroQuantity.</summary>
+        public virtual List<TormeVex.Purchasing.PurchasedPartsGroup> CreatePurchasedPartsGroupsFromInventoryItem(List<InventoryItem> Items, bool AllowZeroQuantity, string BranchName)
+        {
+            List<TormeVex.Purchasing.PurchasedPartsGroup> groups = new List<TormeVex.Purchasing.PurchasedPartsGroup>();
+            foreach (InventoryItem item in Items)
+            {
+                double quantity = AllowZeroQuantity ? 0 : Math.Max(item.QtyBelowReorderPoint, item.MinimumReorderQuantity);
+                groups.Add(new TormeVex.Purchasing.PurchasedPartsGroup
+                {
+                    ItemMasterID = item.ItemID, PartCode = item.Code, Description = item.Description, IsNew = true,
+                    Type = TormeVex.Purchasing.PurchaseOrderType.Stock, PurchaseUoM = item.UnitOfPurchase,
+                    ConversionFactor = item.PUOMConversionFactor == 0 ? 1 : item.PUOMConversionFactor,
+                    Quantity = quantity, BaseCost = item.PurchaseCost, GLAccountNumber = GetGLAccountNumber(item.ItemID, BranchName)
+                });
+            }
+            return groups;
+        }
+
+        /// <summary>The special order line of a part sequence, priced for the vendor.</summary>
+        public virtual TormeVex.Purchasing.PurchasedPartsGroup GetPurchasedPartsGroupFromPartSequenceID(int PartSequenceID, int VendorID)
+        {
+            DataSet set = QuerySet("GetPurchasedPartsGroupFromPartSequenceID", "@PartSequenceID", PartSequenceID, "@VendorID", VendorID);
+            TormeVex.Purchasing.PurchasedPartsGroup group = FillObject<TormeVex.Purchasing.PurchasedPartsGroup>(set.Tables[0].Rows[0]);
+            if (set.Tables.Count > 1)
+                group.PurchasedParts = FillList<TormeVex.Purchasing.PurchasedPart>(set.Tables[1]);
+            return group;
+        }
+
+        /// <summary>The part's instructions, by name.</summary>
+        public virtual Dictionary<string, string> GetPartInstructionsForPart(int PartID)
+        {
+            Dictionary<string, string> instructions = new Dictionary<string, string>();
+            foreach (DataRow row in Query("GetPartInstructionsForPart", "@PartID", PartID).Rows)
+                instructions[row[0].ToString()] = row[1].ToString();
+            return instructions;
+        }
+
+        /// <summary>The special order parts not yet on a purchase order whose work order or part code holds the text.</summary>
+        public virtual DataTable SearchSpecialOrderParts(string SearchText)
+        {
+            return Query("SearchSpecialOrderParts", "@SearchText", SearchText);
+        }
         #endregion
     }
 }

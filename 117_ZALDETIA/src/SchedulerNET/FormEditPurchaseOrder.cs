@@ -116,18 +116,18 @@ namespace ZALDETIA.SchedulerNET {
                                     // A nonzero ExistingLockID means someone else holds this
                                     // order. Its lock ID is kept so that it can be released if the
                                     // user chooses to continue.
-                                    if (m_oLockInfo.ExistingLockID != 0) {
+                                    if (Convert.ToInt32(m_oLockInfo.ExistingLockID) != 0) {
                                         // Keyed by order number, so two orders with the same
                                         // number on one shipment would make Add throw.
                                         lockedPos.Add(purchaseOrder.PurchaseOrderNumber,
                                             IxraRa.GetUserName(m_oLockInfo.UserID, m_oSchedulerConfig));
-                                        orderIds.Add(m_oLockInfo.ExistingLockID);
+                                        orderIds.Add(Convert.ToInt32(m_oLockInfo.ExistingLockID));
                                     } else {
                                         // The probe took the lock itself, so it is released at
                                         // once. Checking the other orders must leave none of them
                                         // locked by this form.
                                         IxraRa.ReleaseLock(m_oSchedulerConfig.FENMEROConnectionString,
-                                            m_oLockInfo.LockID);
+                                            m_oLockInfo.LockID, m_oSchedulerConfig.UseFENMEROSchema);
                                     }
                                 }
                             }
@@ -152,7 +152,7 @@ namespace ZALDETIA.SchedulerNET {
                                     // FormClosing releases.
                                     this.RequestLock(po.PurchaseOrderID, false);
                                     foreach (var lockID in orderIds) {
-                                        IxraRa.ReleaseLock(m_oSchedulerConfig.FENMEROConnectionString, lockID);
+                                        IxraRa.ReleaseLock(m_oSchedulerConfig.FENMEROConnectionString, lockID.ToString(), m_oSchedulerConfig.UseFENMEROSchema);
                                     }
 
                                     // Clears the Cancel that a hidden probe may have left. If this
@@ -178,7 +178,7 @@ namespace ZALDETIA.SchedulerNET {
                 var SelectedVendor = m_sSelectedVendor;
                 var SelectedLocation = m_sSelectedLocation;
                 // New orders pass lock ID 0 to the control.
-                var lockId = m_oLockInfo != null && m_iPurchaseOrderID != 0 ? m_oLockInfo.LockID : 0;
+                var lockId = m_oLockInfo != null && m_iPurchaseOrderID != 0 ? Convert.ToInt32(m_oLockInfo.LockID) : 0;
                 var isReorder = false;
 
                 if (m_iPurchaseOrderID.Equals(string.Empty) && m_sSelectedLocation.Equals(string.Empty)) {
@@ -352,10 +352,10 @@ namespace ZALDETIA.SchedulerNET {
             // Takes or reports the lock on one order, and replaces m_oLockInfo every time, so
             // after the shipment probes it holds only the last result. m_clsAppObject must be
             // non-null whenever an existing order is opened, because its User is read here.
-            m_oLockInfo = IxraRa.RequestLock(m_oSchedulerConfig, m_clsAppObject.User.UserID, "CalnoVio", MasterTables.PurchaseOrders, poID, m_bAllowUnlock, false, HideDialog);
+            m_oLockInfo = IxraRa.RequestLock(m_oSchedulerConfig, m_clsAppObject.User.UserID.ToString(), "CalnoVio", MasterTables.PurchaseOrder, poID.ToString(), m_bAllowUnlock, false, HideDialog);
 
             if (m_oLockInfo != null) {
-                if (m_oLockInfo.LockID == 0) {
+                if (Convert.ToInt32(m_oLockInfo.LockID) == 0) {
                     // A LockID of 0 means the lock was not granted. Initialize runs before the
                     // form is shown, so the form is not closed here; Cancel and _lockFailed are
                     // acted on later in the Activated handler.
@@ -427,8 +427,8 @@ namespace ZALDETIA.SchedulerNET {
             SavePreferences();
 
             // A LockID of 0 means no lock is held, so there is nothing to release.
-            if (m_oLockInfo != null && m_oLockInfo.LockID != 0) {
-                IxraRa.ReleaseLock(m_oSchedulerConfig.FENMEROConnectionString, m_oLockInfo.LockID);
+            if (m_oLockInfo != null && Convert.ToInt32(m_oLockInfo.LockID) != 0) {
+                IxraRa.ReleaseLock(m_oSchedulerConfig.FENMEROConnectionString, m_oLockInfo.LockID, m_oSchedulerConfig.UseFENMEROSchema);
             }
 
             base.OnClosing(e);

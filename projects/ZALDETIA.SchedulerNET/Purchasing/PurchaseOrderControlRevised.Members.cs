@@ -87,6 +87,11 @@ namespace ZALDETIA.SchedulerNET
             // The glass layer is left out of exported drawings (FindLayerVisible), as in 284's control.
             m_ExcludedLayers = new ArrayList();
             m_ExcludedLayers.Add("Glass");
+            // The purchase units of every line (GetUnitsOfMeasure fills it): the unit's name and the line's ID, which the
+            // purchase unit column's lists filter on.
+            m_dtAllUnitsOfMeasure = new DataTable();
+            m_dtAllUnitsOfMeasure.Columns.Add("Unit", typeof(string));
+            m_dtAllUnitsOfMeasure.Columns.Add("ID", typeof(int));
             InitializeComponent();
         }
 

@@ -133,4 +133,51 @@ namespace ZALDETIA.SchedulerNET
             CancelButton = cancel;
         }
     }
+
+    /// <summary>
+    /// 117's special part order search: lists the special order parts not yet on an order whose work order or part
+    /// matches the text typed; the rows picked are the part sequences to order.
+    /// </summary>
+    public class FormSearchSpecialPartOrder : Form
+    {
+        private readonly BaseDataAccess m_oDA;
+        private readonly TextBox txtSearch = new TextBox { Dock = DockStyle.Top };
+        private readonly DataGridView dgvParts = new DataGridView
+        {
+            Dock = DockStyle.Fill, ReadOnly = true, AllowUserToAddRows = false, AllowUserToDeleteRows = false,
+            SelectionMode = DataGridViewSelectionMode.FullRowSelect, RowHeadersVisible = false,
+            AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+        };
+
+        public FormSearchSpecialPartOrder(BaseDataAccess DataAccess)
+        {
+            m_oDA = DataAccess;
+            Text = "Special Part Order Search";
+            Size = new Size(640, 420);
+            StartPosition = FormStartPosition.CenterParent;
+            Button search = new Button { Text = "Search" };
+            Button ok = new Button { Text = "OK", DialogResult = DialogResult.OK };
+            Button cancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel };
+            FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, Height = 34 };
+            buttons.Controls.Add(cancel);
+            buttons.Controls.Add(ok);
+            buttons.Controls.Add(search);
+            Controls.Add(dgvParts);
+            Controls.Add(txtSearch);
+            Controls.Add(buttons);
+            AcceptButton = ok;
+            CancelButton = cancel;
+            search.Click += (s, e) => dgvParts.DataSource = m_oDA.SearchSpecialOrderParts(txtSearch.Text.Trim());
+        }
+
+        /// <summary>The part sequence IDs of the rows picked.</summary>
+        public List<int> SelectedItemIDs
+        {
+            get
+            {
+                return dgvParts.SelectedRows.Cast<DataGridViewRow>()
+                    .Select(r => Convert.ToInt32(((DataRowView)r.DataBoundItem)["PartSequenceID"])).ToList();
+            }
+        }
+    }
 }
