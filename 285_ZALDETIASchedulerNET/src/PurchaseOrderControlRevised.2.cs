@@ -719,7 +719,7 @@ namespace ZALDETIA.SchedulerNET
                                 // maybe the user just checked the PO approval checkbox but then didn't meet the requirements so we need to uncheck it and hide Approved and Date Approved controls
                                 if (this.chkPOApproval.Checked == true)
                                 {
-                                    if (this.m_oOriginalStatus == CommonLibrary.Scheduling.PurchasedPartStatusEnum.UnApproved)
+                                    if (this.m_oOriginalStatus == CommonLibrary.Scheduling.PurchasedPartStatusEnum.NotApproved)
                                     {
                                         // Approval mail goes to the creator only when someone else
                                         // approved an order that was UnApproved when it was

@@ -23,7 +23,7 @@ namespace ZALDETIA.SchedulerNET
 
                     // The branch is chosen by the status of the line passed in, not of the line
                     // being visited, so one call either cancels or restores and never both.
-                    if (ppgToCancel.Status != CommonLibrary.Scheduling.PurchasedPartStatusEnum.PO_CANCELED) //marking as canceled
+                    if (ppgToCancel.Status != CommonLibrary.Scheduling.PurchasedPartStatusEnum.Canceled) //marking as canceled
                     {
                         //update the part in the PurchasedPartsGroups that it should be cancelled
                         if (!purchasedPartsGroup.IsNew && purchasedPartsGroup.PurchasedPartsGroupID == ppgToCancel.PurchasedPartsGroupID)
@@ -91,7 +91,7 @@ namespace ZALDETIA.SchedulerNET
             bool autoSaveNeeded = false;
             // The prompt appears only when the whole order started out canceled and the toolbar
             // offers "UnCancel". Restoring one of its lines then forces a save and close.
-            if (tlbCancel.Text == "UnCancel" && m_PurchaseOrderOriginalStatus  == CommonLibrary.Scheduling.PurchasedPartStatusEnum.PO_CANCELED)
+            if (tlbCancel.Text == "UnCancel" && m_PurchaseOrderOriginalStatus  == CommonLibrary.Scheduling.PurchasedPartStatusEnum.Canceled)
             {
                 // ask the client if save is desired
                 var result = MessageBox.Show("You have uncancelled a line in a cancelled PO. To ensure the PO is in the correct status, the form will save and close. Reopen the PO to make further changes." +
@@ -173,8 +173,8 @@ namespace ZALDETIA.SchedulerNET
                                 {
                                     foreach (CommonLibrary.Purchasing.PurchasedPartsGroup ppg in m_oPurchaseOrder.PurchasedPartsGroups)
                                     {
-                                        if (ppg.Status == CommonLibrary.Scheduling.PurchasedPartStatusEnum.RECEIVED_ITEMS
-                                            || ppg.Status == CommonLibrary.Scheduling.PurchasedPartStatusEnum.PARTIALLY_RECEIVED)
+                                        if (ppg.Status == CommonLibrary.Scheduling.PurchasedPartStatusEnum.Received
+                                            || ppg.Status == CommonLibrary.Scheduling.PurchasedPartStatusEnum.PartiallyReceived)
                                         {
                                             // The total received is the quantity received before
                                             // plus the quantity received now, and it is passed
@@ -500,7 +500,7 @@ namespace ZALDETIA.SchedulerNET
                 {
                     // A line that is not yet in the purchase process or has no ID yet is matched
                     // to units by its item master ID. A saved line is matched by its own group ID.
-                    if (((oPPG.Status == CommonLibrary.Scheduling.PurchasedPartStatusEnum.NOT_YET_IN_PURCHASE_PROCESS || oPPG.PurchasedPartsGroupID == 0) && oPPG.ItemMasterID == uomi.PPGID)
+                    if (((oPPG.Status == CommonLibrary.Scheduling.PurchasedPartStatusEnum.NotPurchased || oPPG.PurchasedPartsGroupID == 0) && oPPG.ItemMasterID == uomi.PPGID)
                         || oPPG.PurchasedPartsGroupID == uomi.PPGID)
                     {
                         // The filter stays on the first match. With no match, the filter from

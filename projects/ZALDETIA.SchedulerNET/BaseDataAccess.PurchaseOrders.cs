@@ -419,13 +419,16 @@ namespace ZALDETIA.SchedulerNET
             foreach (InventoryItem item in Items)
             {
                 double quantity = AllowZeroQuantity ? 0 : Math.Max(item.QtyBelowReorderPoint, item.MinimumReorderQuantity);
-                groups.Add(new TormeVex.Purchasing.PurchasedPartsGroup
+                TormeVex.Purchasing.PurchasedPartsGroup group = new TormeVex.Purchasing.PurchasedPartsGroup
                 {
                     ItemMasterID = item.ItemID, PartCode = item.Code, Description = item.Description, IsNew = true,
                     Type = TormeVex.Purchasing.PurchaseOrderType.Stock, PurchaseUoM = item.UnitOfPurchase,
                     ConversionFactor = item.PUOMConversionFactor == 0 ? 1 : item.PUOMConversionFactor,
                     Quantity = quantity, BaseCost = item.PurchaseCost, GLAccountNumber = GetGLAccountNumber(item.ItemID, BranchName)
-                });
+                };
+                // A line holds its part records; a stock line, one for the item.
+                group.PurchasedParts.Add(new TormeVex.Purchasing.PurchasedPart { ItemMasterID = item.ItemID, PartNumber = item.Code, Description = item.Description, Quantity = quantity });
+                groups.Add(group);
             }
             return groups;
         }

@@ -53,12 +53,6 @@ namespace TormeVex.Scheduling
         Reviewed,
         STARTED,
         UNRECEIVED,
-        Void,
-        // 285's purchase order editor names these states in capitals or as unapproved: the same states.
-        PO_CANCELED = Canceled,
-        UnApproved = NotApproved,
-        RECEIVED_ITEMS = Received,
-        PARTIALLY_RECEIVED = PartiallyReceived,
-        NOT_YET_IN_PURCHASE_PROCESS = NotPurchased
+        Void
     }
 }

@@ -93,8 +93,14 @@ namespace ZALDETIA.SchedulerNET
             this.chkPOApproval.CheckedChanged += new System.EventHandler(this.chkPOApproval_CheckedChanged);
             this.pnlHeader.Controls.Add(this.chkPOApproval);
             this.toolBarPart = new ToolStrip { Name = "toolBarPart", Dock = DockStyle.Top };
-            this.tlbAdd = new ToolStripButton { Name = "tlbAdd", Text = "Add" };
-            this.tlbAdd.Click += new System.EventHandler(this.tlbAdd_Click);
+            // Add offers a stock part (the inventory search) or a special order part; tlbAdd_Click tells them apart by the
+            // item's name (tspStock, mnuStockPart).
+            this.tlbAdd = new ToolStripDropDownButton { Name = "tlbAdd", Text = "Add" };
+            this.tspStock = new ToolStripMenuItem { Name = "tspStock", Text = "Stock Part" };
+            this.tspSpecialPart = new ToolStripMenuItem { Name = "tspSpecialPart", Text = "Special Order Part" };
+            this.tspStock.Click += new System.EventHandler(this.tlbAdd_Click);
+            this.tspSpecialPart.Click += new System.EventHandler(this.tlbAdd_Click);
+            this.tlbAdd.DropDownItems.AddRange(new ToolStripItem[] { this.tspStock, this.tspSpecialPart });
             this.toolBarPart.Items.Add(this.tlbAdd);
             this.tlbUpdate = new ToolStripButton { Name = "tlbUpdate", Text = "Update" };
             this.tlbUpdate.Click += new System.EventHandler(this.tlbUpdate_Click);
@@ -119,7 +125,11 @@ namespace ZALDETIA.SchedulerNET
             this.toolBarPart.Items.Add(this.tlbRefresh);
             this.cmsParts = new ContextMenuStrip(this.components) { Name = "cmsParts" };
             this.mnuAdd = new ToolStripMenuItem { Name = "mnuAdd", Text = "Add" };
-            this.mnuAdd.Click += new System.EventHandler(this.tlbAdd_Click);
+            this.mnuStockPart = new ToolStripMenuItem { Name = "mnuStockPart", Text = "Stock Part" };
+            this.mnuSpecialPart = new ToolStripMenuItem { Name = "mnuSpecialPart", Text = "Special Order Part" };
+            this.mnuStockPart.Click += new System.EventHandler(this.tlbAdd_Click);
+            this.mnuSpecialPart.Click += new System.EventHandler(this.tlbAdd_Click);
+            this.mnuAdd.DropDownItems.AddRange(new ToolStripItem[] { this.mnuStockPart, this.mnuSpecialPart });
             this.cmsParts.Items.Add(this.mnuAdd);
             this.mnuEdit = new ToolStripMenuItem { Name = "mnuEdit", Text = "Edit" };
             this.mnuEdit.Click += new System.EventHandler(this.tlbUpdate_Click);
@@ -163,10 +173,12 @@ namespace ZALDETIA.SchedulerNET
             this.chGroupMethod = new DataGridViewTextBoxColumn { Name = "chGroupMethod", HeaderText = "Group Method" };
             this.chVolume = new DataGridViewTextBoxColumn { Name = "chVolume", HeaderText = "Volume" };
             this.chWeight = new DataGridViewTextBoxColumn { Name = "chWeight", HeaderText = "Weight" };
+            this.chItemMasterExtraField1 = new DataGridViewTextBoxColumn { Name = "chItemMasterExtraField1", HeaderText = "Extra Field 1" };
+            this.chItemMasterExtraField2 = new DataGridViewTextBoxColumn { Name = "chItemMasterExtraField2", HeaderText = "Extra Field 2" };
             this.chExceedsMaxCost = new DataGridViewCheckBoxColumn { Name = "chExceedsMaxCost", HeaderText = "Exceeds Max Cost" };
             this.chPurchaseUOM.DisplayMember = "Unit";
             this.chPurchaseUOM.ValueMember = "Unit";
-            this.dgvParts.Columns.AddRange(new DataGridViewColumn[] { this.chPartOrder, this.chLineNumber, this.chType, this.chPartNumber, this.chVendorPartNumber, this.chDescription, this.chAccountCode, this.chQuantity, this.chPurchaseUOM, this.chCost, this.chExtendedCost, this.chLandedCost, this.chNetCost, this.chReceivedQty, this.chReceivedUOM, this.chStatus, this.chWONumber, this.chSONumber, this.chSalesOrderLine, this.chSequence, this.chComment, this.chExpectedReceiveDate, this.chActualReceiveDate, this.chPromisedDate, this.chRack, this.chSlot, this.chGroupMethod, this.chVolume, this.chWeight, this.chExceedsMaxCost });
+            this.dgvParts.Columns.AddRange(new DataGridViewColumn[] { this.chPartOrder, this.chLineNumber, this.chType, this.chPartNumber, this.chVendorPartNumber, this.chDescription, this.chAccountCode, this.chQuantity, this.chPurchaseUOM, this.chCost, this.chExtendedCost, this.chLandedCost, this.chNetCost, this.chReceivedQty, this.chReceivedUOM, this.chStatus, this.chWONumber, this.chSONumber, this.chSalesOrderLine, this.chSequence, this.chComment, this.chExpectedReceiveDate, this.chActualReceiveDate, this.chPromisedDate, this.chRack, this.chSlot, this.chGroupMethod, this.chVolume, this.chWeight, this.chItemMasterExtraField1, this.chItemMasterExtraField2, this.chExceedsMaxCost });
             this.dgvParts.SelectionChanged += new System.EventHandler(this.dgvParts_SelectionChanged);
             this.dgvParts.CellDoubleClick += new DataGridViewCellEventHandler(this.dgvParts_CellDoubleClick);
             this.dgvParts.CellClick += new DataGridViewCellEventHandler(this.dgvParts_CellClick);
@@ -275,7 +287,11 @@ namespace ZALDETIA.SchedulerNET
         private CheckBox chkConfirmed;
         private CheckBox chkReceptionsAccepted;
         private CheckBox chkPOApproval;
-        private ToolStripButton tlbAdd;
+        private ToolStripDropDownButton tlbAdd;
+        private ToolStripMenuItem tspStock;
+        private ToolStripMenuItem tspSpecialPart;
+        private ToolStripMenuItem mnuStockPart;
+        private ToolStripMenuItem mnuSpecialPart;
         private ToolStripButton tlbUpdate;
         private ToolStripButton tlbRemove;
         private ToolStripButton tlbCancel;
@@ -327,6 +343,8 @@ namespace ZALDETIA.SchedulerNET
         private DataGridViewTextBoxColumn chGroupMethod;
         private DataGridViewTextBoxColumn chVolume;
         private DataGridViewTextBoxColumn chWeight;
+        private DataGridViewTextBoxColumn chItemMasterExtraField1;
+        private DataGridViewTextBoxColumn chItemMasterExtraField2;
         private DataGridViewCheckBoxColumn chExceedsMaxCost;
         private DataGridViewTextBoxColumn dgvColDate;
         private DataGridViewTextBoxColumn dgvColUser;

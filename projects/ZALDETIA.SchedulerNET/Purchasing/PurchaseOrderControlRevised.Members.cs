@@ -168,6 +168,7 @@ namespace ZALDETIA.SchedulerNET
             if (PurchasedPartsGroups != null && PurchasedPartsGroups.Count > 0)
             {
                 AddPurchasedPartGroups(PurchasedPartsGroups, m_bIsStock ? PurchaseOrderType.Stock : PurchaseOrderType.SpecialPartsOrder);
+                CalculateTotalPartCost();
             }
             else
             {
@@ -176,8 +177,26 @@ namespace ZALDETIA.SchedulerNET
                 PopulatePurchasedPartsGroupsToGrid();
                 CalculateTotalPartCost();
             }
-            SetControlState();
             m_InitialLoadInProgress = false;
+            // A new order takes the vendor and branch the caller chose for its lines (by name), where the lists hold them.
+            if (!m_ExistingPO)
+            {
+                foreach (POBranch branch in cboBranches.Items)
+                {
+                    if (cboBranches.SelectedItem == null && branch.Name == m_sSelectedLocation)
+                    {
+                        cboBranches.SelectedItem = branch;
+                    }
+                }
+                foreach (POVendor vendor in cboVendors.Items)
+                {
+                    if (cboVendors.SelectedItem == null && vendor.Name == m_sSelectedVendor)
+                    {
+                        cboVendors.SelectedItem = vendor;
+                    }
+                }
+            }
+            SetControlState();
         }
 
         /// <summary>
