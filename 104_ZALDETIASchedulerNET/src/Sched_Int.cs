@@ -404,6 +404,8 @@ namespace ZALDETIA.SchedulerNET
         Forecasting = InventoryForecasting,
         Journal = ScanFilterJournal,
         LoadShipment = ScanWorkOrderInShippment,
+        PurchaseOrders = 21,
+        FormPurchaseOrder = 22,
     }
 
     public enum ScheduleControlSource

@@ -9,6 +9,7 @@ namespace ZALDETIA.InventoryManager
         /// The numeric value follows declaration order, so append new members at the end.
         /// </summary>
         InventoryItem,
-        PurchaseOrder
+        PurchaseOrder,
+        Default = 2
     }
 }

@@ -323,7 +323,7 @@ namespace ZALDETIA.SchedulerNET
                                 bomStream = m_oDA.GetPrimeStreamForWorkOrder(workOrders.LineItemID, ViewImagePullFrom.PrimeContainer);
                                 ZALDETIA.Controls.RenderControl.DrawDXF.RenderDXF bomParser = new ZALDETIA.Controls.RenderControl.DrawDXF.RenderDXF();
 
-                                bomParser.PrimeContainers = new ZALDETIA.Controls.RenderControl.Primes.PrimeConverter().ConvertStreamToPrimes(bomStream);
+                                bomParser.PrimeContainers = new ZALDETIA.Controls.RenderControl.PrimeConverter().ConvertStreamToPrimes(bomStream);
                                 ZALDETIA.Controls.RenderControl.Primes.PrimeContainer oPrimeContainer;
                                 ZALDETIA.Controls.RenderControl.Primes.LayerContainer oLayerContainer;
                                 ArrayList oFilteredLayerTags = new ArrayList();

@@ -971,10 +971,10 @@ namespace ZALDETIA.SchedulerNET
             if (m_oVarianceReasons != null && m_oVarianceReasons.Rows != null && m_oVarianceReasons.Rows.Count > 0)
             {
                 FormPurchaseOrderVariance form = new FormPurchaseOrderVariance();
-                form.Initialize(m_oVarianceReasons, PurchasedPartGroups, m_oDA.SchedulerConfiguration, AllowDeletion);
+                form.Initialize(m_oVarianceReasons, PurchasedPartGroups.SelectMany(g => g.PurchasedParts).ToList(), m_oDA.SchedulerConfiguration);
                 form.ShowDialog();
                 bOkClick = form.DialogResult == DialogResult.OK;
-                if (form.IsDirty)
+                if (bOkClick)
                 {
                     SetFlagIsDirty(true);
                 }

@@ -393,6 +393,7 @@ namespace ZALDETIA.View
         /// none.
         /// </summary>
         LineItemElseLineItemMaster = 5,
+        PrimeContainer = 6,
     }
 
     public enum ViewImageType

@@ -64,6 +64,11 @@ namespace ZALDETIA.ActiveReports
             new PdfExport().Export(m_oDocument, FileName);
         }
 
+        public void ExportRTFToFile(string FileName)
+        {
+            new RtfExport().Export(m_oDocument, FileName);
+        }
+
         public void ExportPDFToUserSpecifiedFile(IWin32Window Owner)
         {
             string sFile = AskFileName(Owner, "PDF (*.pdf)|*.pdf");

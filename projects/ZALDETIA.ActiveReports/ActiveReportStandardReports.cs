@@ -22,5 +22,23 @@ namespace ZALDETIA.ActiveReports
                 "</Report>";
             return new ActiveReportWrapper(ActiveReportLayoutType.ActiveReportsTwo, new List<ScriptReference>(), layout, "//MaterialCut/CutParts/CutPart", XMLFileName);
         }
+
+        /// <summary>
+        /// The purchase order's special-order lines as 285's editor writes them (PO/LINES/LINE) for
+        /// its RTF export: the PO number over one line per work order (line, sales order, work order,
+        /// quantity, customer, instructions).
+        /// </summary>
+        public static ActiveReportWrapper GetPurchaseReportGrouped(string xmlFile)
+        {
+            const string layout =
+                "<Report>" +
+                "<Section Type=\"PageHeader\"><Label Text=\"Purchase order\" /><TextBox DataField=\"//PO/PONUMBER\" /></Section>" +
+                "<Section Type=\"Detail\">" +
+                "<TextBox DataField=\"ID\" /><TextBox DataField=\"SALESORDERNUMBER\" /><TextBox DataField=\"WORKORDERNUMBER\" />" +
+                "<TextBox DataField=\"QUANTITY\" /><TextBox DataField=\"CUSTOMER\" /><TextBox DataField=\"INSTRUCTIONS\" />" +
+                "</Section>" +
+                "</Report>";
+            return new ActiveReportWrapper(ActiveReportLayoutType.ActiveReportsTwo, new List<ScriptReference>(), layout, "//PO/LINES/LINE", xmlFile);
+        }
     }
 }

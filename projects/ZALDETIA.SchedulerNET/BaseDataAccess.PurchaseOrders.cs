@@ -405,6 +405,29 @@ namespace ZALDETIA.SchedulerNET
             return table.Rows.Count == 0 || table.Rows[0][0] == DBNull.Value ? null : new System.IO.MemoryStream((byte[])table.Rows[0][0]);
         }
 
+        /// <summary>A unit's drawing as DXF text (285's Decralite export): the unit drawing handed in (UnitDrawing, else
+        /// UnitDrawingComp), else the line item's saved primes from PullFrom. With UseImageLayerRules, only the layers the rules
+        /// name (comma, semicolon or line separated) are drawn. Empty when the unit has no drawing.</summary>
+        public virtual string CreateWorkOrderImageToDFX(object UnitDrawing, object UnitDrawingComp, string LayerImageRules, bool UseImageLayerRules,
+            Guid LineItemID, ViewImagePullFrom PullFrom, string ViewName, int DrawingReferenceID)
+        {
+            object drawing = UnitDrawing is byte[] || (UnitDrawing is string && ((string)UnitDrawing).Length > 0) ? UnitDrawing : UnitDrawingComp;
+            System.IO.Stream stream = drawing is byte[] ? new System.IO.MemoryStream((byte[])drawing)
+                : drawing is string && ((string)drawing).Length > 0 ? new System.IO.MemoryStream(System.Text.Encoding.ASCII.GetBytes((string)drawing))
+                : GetPrimeStreamForWorkOrder(LineItemID, PullFrom);
+            ArrayList primes = new ZALDETIA.Controls.RenderControl.PrimeConverter().ConvertStreamToPrimes(stream);
+            if (primes == null)
+                return string.Empty;
+            ArrayList layers = null;
+            if (UseImageLayerRules && !string.IsNullOrEmpty(LayerImageRules))
+            {
+                layers = new ArrayList();
+                foreach (string name in LayerImageRules.Split(new[] { ',', ';', '\r', '\n' }, StringSplitOptions.RemoveEmptyEntries))
+                    layers.Add(new ZALDETIA.Controls.RenderControl.LayerTag(name.Trim(), true));
+            }
+            return new ZALDETIA.Controls.RenderControl.DrawDXF.RenderDXF(primes).DrawPrimesDXF(layers);
+        }
+
         /// <summary>The database server's date and time (lots are dated by it, not by the client's clock).</summary>
         public virtual DateTime GetServerDate()
         {
