@@ -140,7 +140,7 @@ namespace ZALDETIA.SchedulerNET
             return GetAllActiveReportsIncludingSubReports();
         }
 
-        public virtual bool IsItemMasterLotControlled(int ItemMasterID, SqlConnection Connection)
+        public virtual bool IsItemMasterLotControlled(int ItemMasterID, SqlConnection Connection = null)
         {
             return Convert.ToBoolean(ScalarOn(Connection, "IsItemMasterLotControlled", "@ItemMasterID", ItemMasterID) ?? false);
         }
@@ -209,5 +209,277 @@ namespace ZALDETIA.SchedulerNET
             List<VendorPart> parts = FillList<VendorPart>(Query("GetVendorPartLocation", "@ItemMasterID", ItemMasterID, "@BranchID", BranchID, "@VendorID", VendorID));
             return parts.Count > 0 ? parts[0] : null;
         }
+
+        #region The purchase order editor's calls (285's PurchaseOrderControlRevised)
+        /// <summary>The vendors that supply the item master to the branch (0, 0: every vendor).</summary>
+        public virtual List<TormeVex.Purchasing.POVendor> GetVendors(int ItemMasterID, int BranchID)
+        {
+            return FillList<TormeVex.Purchasing.POVendor>(Query("GetPurchaseOrderVendors", "@ItemMasterID", ItemMasterID, "@BranchID", BranchID));
+        }
+
+        /// <summary>The branches the item master is stocked at (0: every branch).</summary>
+        public virtual List<TormeVex.Purchasing.POBranch> GetBranches(int ItemMasterID)
+        {
+            return FillList<TormeVex.Purchasing.POBranch>(Query("GetPurchaseOrderBranches", "@ItemMasterID", ItemMasterID));
+        }
+
+        /// <summary>The currencies (soft-deleted ones too, asked for); DefaultCurrencyID is set to the default one.</summary>
+        public virtual Dictionary<int, string> GetCurrencies(ref int DefaultCurrencyID, bool IncludeSoftDeleted)
+        {
+            Dictionary<int, string> currencies = new Dictionary<int, string>();
+            foreach (DataRow row in Query("GetCurrencies", "@IncludeSoftDeleted", IncludeSoftDeleted).Rows)
+            {
+                currencies[Convert.ToInt32(row["CurrencyID"])] = row["Name"].ToString();
+                if (row.Table.Columns.Contains("IsDefault") && Convert.ToBoolean(row["IsDefault"]))
+                    DefaultCurrencyID = Convert.ToInt32(row["CurrencyID"]);
+            }
+            return currencies;
+        }
+
+        /// <summary>The units the item master can be ordered in, each with its factor to the purchase unit handed in.</summary>
+        public virtual Dictionary<string, double> GetUnitOfMeasureConversionFactors(int ItemMasterID, string PurchaseUoM, double ConversionFactor)
+        {
+            Dictionary<string, double> units = new Dictionary<string, double>();
+            if (!string.IsNullOrEmpty(PurchaseUoM))
+                units[PurchaseUoM] = ConversionFactor;
+            foreach (DataRow row in GetUnitsOfMeasureForItemMaster(ItemMasterID, false, null).Rows)
+                units[row["Unit"].ToString()] = Convert.ToDouble(row["ConversionFactor"]);
+            return units;
+        }
+
+        public virtual void GetOrderPartViewItems(IView View, int ItemMasterID, int PurchasedPartsGroupID)
+        {
+            FillViewItems(View, Query("GetOrderPartViewItems", "@ItemMasterID", ItemMasterID, "@PurchasedPartsGroupID", PurchasedPartsGroupID));
+        }
+
+        /// <summary>Fills the view with the fields of one special order part (its part and part sequence) for the vendor and branch.</summary>
+        public virtual void GetSpecialOrderPartViewItems(IView View, List<int> Fields, object Paging, int PartID, int PartSequenceID, int VendorID, int BranchID, bool ForPurchaseOrder)
+        {
+            GetSpecialOrderPartViewItems(View, Fields, Paging, new List<Tuple<int, int>> { Tuple.Create(PartID, PartSequenceID) }, VendorID, BranchID, ForPurchaseOrder);
+        }
+
+        public virtual List<TormeVex.Purchasing.PurchaseOrder> GetPurchaseOrdersForVendorShipmentID(int VendorShipmentID)
+        {
+            return FillList<TormeVex.Purchasing.PurchaseOrder>(Query("GetPurchaseOrdersForVendorShipmentID", "@VendorShipmentID", VendorShipmentID));
+        }
+
+        public virtual int AddVendorShipment(int VendorID, string Name)
+        {
+            return Convert.ToInt32(Query("AddVendorShipment", "@VendorID", VendorID, "@Name", Name).Rows[0][0]);
+        }
+
+        /// <summary>The vendor's shipments not yet received, to choose one for an order.</summary>
+        public virtual DataTable GetNonReceivedVendorShipmentsForVendor(int VendorID)
+        {
+            return Query("GetNonReceivedVendorShipmentsForVendor", "@VendorID", VendorID);
+        }
+
+        public virtual List<TormeVex.Purchasing.LandedCost> GetLandedCostsForVendorShipment(int VendorShipmentID)
+        {
+            return FillList<TormeVex.Purchasing.LandedCost>(Query("GetLandedCostsForVendorShipment", "@VendorShipmentID", VendorShipmentID));
+        }
+
+        public virtual List<TormeVex.Purchasing.VendorDiscount> GetVendorDiscountsForVendorShipment(int VendorShipmentID, int ExcludedPurchaseOrderID)
+        {
+            return FillList<TormeVex.Purchasing.VendorDiscount>(Query("GetVendorDiscountsForVendorShipment", "@VendorShipmentID", VendorShipmentID,
+                "@ExcludedPurchaseOrderID", ExcludedPurchaseOrderID));
+        }
+
+        public virtual void SaveLandedCosts(TormeVex.Purchasing.LandedCostList LandedCosts, int PurchaseOrderID)
+        {
+            Execute("DeleteLandedCostsForPurchaseOrder", "@PurchaseOrderID", PurchaseOrderID);
+            foreach (TormeVex.Purchasing.LandedCost cost in LandedCosts)
+                Execute("SaveLandedCost", "@PurchaseOrderID", PurchaseOrderID, "@Name", cost.Name, "@CalculatedCost", cost.CalculatedCost);
+        }
+
+        public virtual void SaveVendorDiscountsForPurchaseOrder(TormeVex.Purchasing.VendorDiscountList Discounts, int PurchaseOrderID)
+        {
+            Execute("DeleteVendorDiscountsForPurchaseOrder", "@PurchaseOrderID", PurchaseOrderID);
+            foreach (TormeVex.Purchasing.VendorDiscount discount in Discounts)
+                Execute("SaveVendorDiscount", "@PurchaseOrderID", PurchaseOrderID, "@Name", discount.Name, "@CalculatedAmount", discount.CalculatedAmount);
+        }
+
+        public virtual List<POVariance> GetVariance(int PurchaseOrderID)
+        {
+            return FillList<POVariance>(Query("GetPurchaseOrderVariance", "@PurchaseOrderID", PurchaseOrderID));
+        }
+
+        public virtual void SaveVariance(List<POVariance> Variances)
+        {
+            foreach (POVariance variance in Variances)
+                Execute("SavePurchaseOrderVariance", "@PurchasedPartID", variance.PurchasedPartID, "@QtyOrdered", variance.QtyOrdered,
+                    "@QtyVariance", variance.QtyVariance, "@VarianceTypeID", variance.Variance == null ? 0 : variance.Variance.VarianceTypeID);
+        }
+
+        /// <summary>False with the message when a line's received quantity passes the receiving threshold.</summary>
+        public virtual bool ValidatePurchaseOrderReceivingThresholds(TormeVex.Purchasing.PurchaseOrder PurchaseOrder, ref string Message)
+        {
+            DataTable table = Query("ValidatePurchaseOrderReceivingThresholds", "@PurchaseOrderID", PurchaseOrder.PurchaseOrderID);
+            if (table.Rows.Count == 0)
+                return true;
+            Message = string.Join(Environment.NewLine, table.Rows.Cast<DataRow>().Select(r => r[0].ToString()));
+            return false;
+        }
+
+        public virtual bool HasObsoletePart(int ItemMasterID)
+        {
+            return Convert.ToBoolean(Query("HasObsoletePart", "@ItemMasterID", ItemMasterID).Rows[0][0]);
+        }
+
+        public virtual string GetGLAccountNumber(int ItemMasterID, string BranchName)
+        {
+            DataTable table = Query("GetGLAccountNumber", "@ItemMasterID", ItemMasterID, "@BranchName", BranchName);
+            return table.Rows.Count == 0 ? string.Empty : table.Rows[0][0].ToString();
+        }
+
+        public virtual void GetSalesOrderNumberAndLineNumberForWorkOrderNumber(string WorkOrderNumber, out string SalesOrderNumber, out string SalesOrderLineNumber)
+        {
+            DataTable table = Query("GetSalesOrderNumberAndLineNumberForWorkOrderNumber", "@WorkOrderNumber", WorkOrderNumber);
+            SalesOrderNumber = table.Rows.Count == 0 ? string.Empty : table.Rows[0][0].ToString();
+            SalesOrderLineNumber = table.Rows.Count == 0 ? string.Empty : table.Rows[0][1].ToString();
+        }
+
+        public virtual string GetWorkOrderNumberGivenPartSequence(int PartSequenceID)
+        {
+            DataTable table = Query("GetWorkOrderNumberGivenPartSequence", "@PartSequenceID", PartSequenceID);
+            return table.Rows.Count == 0 ? string.Empty : table.Rows[0][0].ToString();
+        }
+
+        public virtual int GetAssemblyIDGivenPartSequenceNumber(int PartSequenceID)
+        {
+            DataTable table = Query("GetAssemblyIDGivenPartSequenceNumber", "@PartSequenceID", PartSequenceID);
+            return table.Rows.Count == 0 ? 0 : Convert.ToInt32(table.Rows[0][0]);
+        }
+
+        public virtual DataTable GetAssemblyInstructions(int AssemblyID)
+        {
+            return Query("GetAssemblyInstructions", "@AssemblyID", AssemblyID);
+        }
+
+        public virtual DataTable GetPartInstructions(int PartID)
+        {
+            return Query("GetPartInstructions", "@PartID", PartID);
+        }
+
+        /// <summary>The vendor all the special order lines' line items were quoted with, or -1 when they differ.</summary>
+        public virtual int GetCommonVendorIDForLineItems(List<Guid> LineItemIDs)
+        {
+            DataTable table = Query("GetCommonVendorIDForLineItems", "@LineItemIDs", string.Join(",", LineItemIDs));
+            return table.Rows.Count == 1 ? Convert.ToInt32(table.Rows[0][0]) : -1;
+        }
+
+        public virtual List<TormeVex.Purchasing.POApprovalTier> GetPOApprovalTierForUser(Guid? UserID)
+        {
+            return FillList<TormeVex.Purchasing.POApprovalTier>(Query("GetPOApprovalTierForUser", "@UserID", UserID));
+        }
+
+        /// <summary>The e-mail addresses of the users whose approval tier covers the amount, above the user.</summary>
+        public virtual List<string> GetAllHigherUsersEmail(Guid? UserID, double Amount)
+        {
+            return Query("GetAllHigherUsersEmail", "@UserID", UserID, "@Amount", Amount).Rows.Cast<DataRow>().Select(r => r[0].ToString()).ToList();
+        }
+
+        public virtual DataTable GetLineItemIDByPartSequenceID(List<int> PartSequenceIDs)
+        {
+            return Query("GetLineItemIDByPartSequenceID", "@PartSequenceIDs", string.Join(",", PartSequenceIDs));
+        }
+
+        /// <summary>The image layer rules saved for exported drawings (empty: none).</summary>
+        public virtual string LoadImageLayer()
+        {
+            DataTable table = Query("LoadImageLayer");
+            return table.Rows.Count == 0 ? string.Empty : table.Rows[0][0].ToString();
+        }
+
+        /// <summary>The work order the line item was made for.</summary>
+        public virtual TormeVex.Scheduling.WorkOrder GetOriginalOrder(Guid LineItemID)
+        {
+            DataTable table = Query("GetOriginalOrder", "@LineItemID", LineItemID);
+            return table.Rows.Count == 0 ? null : FillObject<TormeVex.Scheduling.WorkOrder>(table.Rows[0]);
+        }
+
+        /// <summary>The saved drawing (primes) of the line item, from the image source asked for.</summary>
+        public virtual System.IO.Stream GetPrimeStreamForWorkOrder(Guid LineItemID, ViewImagePullFrom PullFrom)
+        {
+            DataTable table = Query("GetPrimeStreamForWorkOrder", "@LineItemID", LineItemID, "@PullFrom", (int)PullFrom);
+            return table.Rows.Count == 0 || table.Rows[0][0] == DBNull.Value ? null : new System.IO.MemoryStream((byte[])table.Rows[0][0]);
+        }
+
+        /// <summary>A unit's drawing as DXF text (285's Decralite export): the unit drawing handed in (UnitDrawing, else
+        /// UnitDrawingComp), else the line item's saved primes from PullFrom. With UseImageLayerRules, only the layers the rules
+        /// name (comma, semicolon or line separated) are drawn. Empty when the unit has no drawing.</summary>
+        public virtual string CreateWorkOrderImageToDFX(object UnitDrawing, object UnitDrawingComp, string LayerImageRules, bool UseImageLayerRules,
+            Guid LineItemID, ViewImagePullFrom PullFrom, string ViewName, int DrawingReferenceID)
+        {
+            object drawing = UnitDrawing is byte[] || (UnitDrawing is string && ((string)UnitDrawing).Length > 0) ? UnitDrawing : UnitDrawingComp;
+            System.IO.Stream stream = drawing is byte[] ? new System.IO.MemoryStream((byte[])drawing)
+                : drawing is string && ((string)drawing).Length > 0 ? new System.IO.MemoryStream(System.Text.Encoding.ASCII.GetBytes((string)drawing))
+                : GetPrimeStreamForWorkOrder(LineItemID, PullFrom);
+            ArrayList primes = new ZALDETIA.Controls.RenderControl.PrimeConverter().ConvertStreamToPrimes(stream);
+            if (primes == null)
+                return string.Empty;
+            ArrayList layers = null;
+            if (UseImageLayerRules && !string.IsNullOrEmpty(LayerImageRules))
+            {
+                layers = new ArrayList();
+                foreach (string name in LayerImageRules.Split(new[] { ',', ';', '\r', '\n' }, StringSplitOptions.RemoveEmptyEntries))
+                    layers.Add(new ZALDETIA.Controls.RenderControl.LayerTag(name.Trim(), true));
+            }
+            return new ZALDETIA.Controls.RenderControl.DrawDXF.RenderDXF(primes).DrawPrimesDXF(layers);
+        }
+
+        /// <summary>The database server's date and time (lots are dated by it, not by the client's clock).</summary>
+        public virtual DateTime GetServerDate()
+        {
+            return Convert.ToDateTime(Query("GetServerDate").Rows[0][0]);
+        }
+
+        /// <summary>One new stock line per inventory item picked (117's part search), in its purchase unit; the quantity is the
+        /// item's shortfall below its reorder point, at least its minimum reorder quantity, unless AllowZeroQuantity.</summary>
+        public virtual List<TormeVex.Purchasing.PurchasedPartsGroup> CreatePurchasedPartsGroupsFromInventoryItem(List<InventoryItem> Items, bool AllowZeroQuantity, string BranchName)
+        {
+            List<TormeVex.Purchasing.PurchasedPartsGroup> groups = new List<TormeVex.Purchasing.PurchasedPartsGroup>();
+            foreach (InventoryItem item in Items)
+            {
+                double quantity = AllowZeroQuantity ? 0 : Math.Max(item.QtyBelowReorderPoint, item.MinimumReorderQuantity);
+                TormeVex.Purchasing.PurchasedPartsGroup group = new TormeVex.Purchasing.PurchasedPartsGroup
+                {
+                    ItemMasterID = item.ItemID, PartCode = item.Code, Description = item.Description, IsNew = true,
+                    Type = TormeVex.Purchasing.PurchaseOrderType.Stock, PurchaseUoM = item.UnitOfPurchase,
+                    ConversionFactor = item.PUOMConversionFactor == 0 ? 1 : item.PUOMConversionFactor,
+                    Quantity = quantity, BaseCost = item.PurchaseCost, GLAccountNumber = GetGLAccountNumber(item.ItemID, BranchName)
+                };
+                // A line holds its part records; a stock line, one for the item.
+                group.PurchasedParts.Add(new TormeVex.Purchasing.PurchasedPart { ItemMasterID = item.ItemID, PartNumber = item.Code, Description = item.Description, Quantity = quantity });
+                groups.Add(group);
+            }
+            return groups;
+        }
+
+        /// <summary>The special order line of a part sequence, priced for the vendor.</summary>
+        public virtual TormeVex.Purchasing.PurchasedPartsGroup GetPurchasedPartsGroupFromPartSequenceID(int PartSequenceID, int VendorID)
+        {
+            DataSet set = QuerySet("GetPurchasedPartsGroupFromPartSequenceID", "@PartSequenceID", PartSequenceID, "@VendorID", VendorID);
+            TormeVex.Purchasing.PurchasedPartsGroup group = FillObject<TormeVex.Purchasing.PurchasedPartsGroup>(set.Tables[0].Rows[0]);
+            if (set.Tables.Count > 1)
+                group.PurchasedParts = FillList<TormeVex.Purchasing.PurchasedPart>(set.Tables[1]);
+            return group;
+        }
+
+        /// <summary>The part's instructions, by name.</summary>
+        public virtual Dictionary<string, string> GetPartInstructionsForPart(int PartID)
+        {
+            Dictionary<string, string> instructions = new Dictionary<string, string>();
+            foreach (DataRow row in Query("GetPartInstructionsForPart", "@PartID", PartID).Rows)
+                instructions[row[0].ToString()] = row[1].ToString();
+            return instructions;
+        }
+
+        /// <summary>The special order parts not yet on a purchase order whose work order or part code holds the text.</summary>
+        public virtual DataTable SearchSpecialOrderParts(string SearchText)
+        {
+            return Query("SearchSpecialOrderParts", "@SearchText", SearchText);
+        }
+        #endregion
     }
 }
