@@ -32,14 +32,7 @@ namespace ZALDETIA.SchedulerNET
 
         public static string ToDescriptionString(Enum Value)
         {
-            FieldInfo field = Value.GetType().GetField(Value.ToString());
-            if (field == null)
-                return Value.ToString();
-            EnumDescriptionAttribute own = field.GetCustomAttribute<EnumDescriptionAttribute>();
-            if (own != null)
-                return own.Description;
-            DescriptionAttribute description = field.GetCustomAttribute<DescriptionAttribute>();
-            return description != null ? description.Description : Value.ToString();
+            return LandedCostLib.GetEnumDescription(Value);
         }
 
         /// <summary>The value whose display text is the one handed in.</summary>
