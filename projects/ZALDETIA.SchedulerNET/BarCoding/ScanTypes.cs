@@ -36,6 +36,11 @@ namespace ZALDETIA.SchedulerNET
         }
     }
 
+    /// <summary>A list of named IDs (shifts, branches), as the release and change-start dialogs fill their combo boxes from it.</summary>
+    public class NameIntList : List<NameInt>
+    {
+    }
+
     /// <summary>The assembly sequences a scan found.</summary>
     public class AssemblySequenceList : List<AssemblySequence>
     {
