@@ -50,7 +50,7 @@ namespace ZALDETIA.SchedulerNET
     /// <summary>
     /// Lists the vendor's shipments not yet received; the one picked (or a new name typed) is the order's shipment.
     /// </summary>
-    public class FormChooseVendorShipment : Form
+    public class FormChooseVendorShipment : TrackingDialog
     {
         private readonly TextBox txtName = new TextBox { Dock = DockStyle.Top };
         private readonly DataGridView dgvShipments = new DataGridView
@@ -60,20 +60,11 @@ namespace ZALDETIA.SchedulerNET
             AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
         };
 
-        public FormChooseVendorShipment()
+        public FormChooseVendorShipment() : base(string.Empty, new Panel())
         {
             Size = new Size(460, 340);
-            StartPosition = FormStartPosition.CenterParent;
-            Button ok = new Button { Text = "OK", DialogResult = DialogResult.OK };
-            Button cancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel };
-            FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, Height = 34 };
-            buttons.Controls.Add(cancel);
-            buttons.Controls.Add(ok);
-            Controls.Add(dgvShipments);
-            Controls.Add(txtName);
-            Controls.Add(buttons);
-            AcceptButton = ok;
-            CancelButton = cancel;
+            Controls[0].Controls.Add(dgvShipments);
+            Controls[0].Controls.Add(txtName);
             dgvShipments.SelectionChanged += (s, e) =>
             {
                 if (dgvShipments.CurrentRow != null && dgvShipments.Columns.Contains("Name"))
@@ -103,27 +94,17 @@ namespace ZALDETIA.SchedulerNET
     /// Shows the line checks' warnings and errors before a save: with errors only Cancel is offered; with warnings
     /// only, OK goes on with the save.
     /// </summary>
-    public class FormDisplayPurchasedPartValidationMessages : Form
+    public class FormDisplayPurchasedPartValidationMessages : TrackingDialog
     {
         public FormDisplayPurchasedPartValidationMessages(List<string> WarningMessages, List<string> ErrorMessages, Icon Icon,
             SchedulerConfiguration Configuration, bool AllowContinue)
+            : base("Purchase Order", new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Vertical })
         {
-            Text = "Purchase Order";
             if (Icon != null)
                 this.Icon = Icon;
             Size = new Size(520, 360);
-            StartPosition = FormStartPosition.CenterParent;
-            TextBox txtMessages = new TextBox { Dock = DockStyle.Fill, Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Vertical };
-            txtMessages.Text = PurchaseOrderControlRevised.GetPartsLineValidationMessage(WarningMessages, ErrorMessages);
-            Button ok = new Button { Text = "OK", DialogResult = DialogResult.OK, Enabled = AllowContinue && ErrorMessages.Count == 0 };
-            Button cancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel };
-            FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, Height = 34 };
-            buttons.Controls.Add(cancel);
-            buttons.Controls.Add(ok);
-            Controls.Add(txtMessages);
-            Controls.Add(buttons);
-            AcceptButton = ok;
-            CancelButton = cancel;
+            Controls[0].Text = PurchaseOrderControlRevised.GetPartsLineValidationMessage(WarningMessages, ErrorMessages);
+            btnOK.Enabled = AllowContinue && ErrorMessages.Count == 0;
         }
     }
 
@@ -131,7 +112,7 @@ namespace ZALDETIA.SchedulerNET
     /// 117's special part order search: lists the special order parts not yet on an order whose work order or part
     /// matches the text typed; the rows picked are the part sequences to order.
     /// </summary>
-    public class FormSearchSpecialPartOrder : Form
+    public class FormSearchSpecialPartOrder : TrackingDialog
     {
         private readonly BaseDataAccess m_oDA;
         private readonly TextBox txtSearch = new TextBox { Dock = DockStyle.Top };
@@ -142,24 +123,14 @@ namespace ZALDETIA.SchedulerNET
             AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
         };
 
-        public FormSearchSpecialPartOrder(BaseDataAccess DataAccess)
+        public FormSearchSpecialPartOrder(BaseDataAccess DataAccess) : base("Special Part Order Search", new Panel())
         {
             m_oDA = DataAccess;
-            Text = "Special Part Order Search";
             Size = new Size(640, 420);
-            StartPosition = FormStartPosition.CenterParent;
             Button search = new Button { Text = "Search" };
-            Button ok = new Button { Text = "OK", DialogResult = DialogResult.OK };
-            Button cancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel };
-            FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, Height = 34 };
-            buttons.Controls.Add(cancel);
-            buttons.Controls.Add(ok);
             buttons.Controls.Add(search);
-            Controls.Add(dgvParts);
-            Controls.Add(txtSearch);
-            Controls.Add(buttons);
-            AcceptButton = ok;
-            CancelButton = cancel;
+            Controls[0].Controls.Add(dgvParts);
+            Controls[0].Controls.Add(txtSearch);
             search.Click += (s, e) => dgvParts.DataSource = m_oDA.SearchSpecialOrderParts(txtSearch.Text.Trim());
         }
 

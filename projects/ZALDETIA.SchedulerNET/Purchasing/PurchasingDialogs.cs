@@ -13,29 +13,19 @@ namespace ZALDETIA.SchedulerNET
     /// Written from its callers (285's discount and landed cost controls); in no part. Lists the active templates
     /// (discount or landed cost) for the order's kind and returns the row picked with OK or a double click.
     /// </summary>
-    public abstract class FormTemplateChooser : Form
+    public abstract class FormTemplateChooser : TrackingDialog
     {
-        protected readonly DataGridView dgvTemplates = new DataGridView
+        protected readonly DataGridView dgvTemplates;
+
+        protected FormTemplateChooser(string Title) : base(Title, new DataGridView
         {
-            Dock = DockStyle.Fill, ReadOnly = true, AllowUserToAddRows = false, AllowUserToDeleteRows = false,
+            ReadOnly = true, AllowUserToAddRows = false, AllowUserToDeleteRows = false,
             SelectionMode = DataGridViewSelectionMode.FullRowSelect, MultiSelect = false, RowHeadersVisible = false,
             AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
-        };
-
-        protected FormTemplateChooser(string Title)
+        })
         {
-            Text = Title;
+            dgvTemplates = (DataGridView)Controls[0];
             Size = new Size(520, 360);
-            StartPosition = FormStartPosition.CenterParent;
-            Button ok = new Button { Text = "OK", DialogResult = DialogResult.OK, Anchor = AnchorStyles.Right };
-            Button cancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel, Anchor = AnchorStyles.Right };
-            FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, Height = 34 };
-            buttons.Controls.Add(cancel);
-            buttons.Controls.Add(ok);
-            Controls.Add(dgvTemplates);
-            Controls.Add(buttons);
-            AcceptButton = ok;
-            CancelButton = cancel;
             dgvTemplates.CellDoubleClick += (s, e) => { if (e.RowIndex >= 0) { DialogResult = DialogResult.OK; } };
             FormClosing += (s, e) => { if (DialogResult == DialogResult.OK && SelectedTemplateRow == null) e.Cancel = true; };
         }
@@ -139,26 +129,16 @@ namespace ZALDETIA.SchedulerNET
     /// Written from its caller (285's PurchasingClassLibrary.CreatePurchaseOrderIntegrationFile); in no part. Shows
     /// the purchase order's integration file name, which the user may change, before the file is written.
     /// </summary>
-    public class FormIntegrationDialog : Form
+    public class FormIntegrationDialog : TrackingDialog
     {
         private readonly TextBox txtFileName = new TextBox { Dock = DockStyle.Top };
         private readonly Label lblPurchaseOrder = new Label { Dock = DockStyle.Top, Height = 24 };
 
-        public FormIntegrationDialog()
+        public FormIntegrationDialog() : base("Vendor Integration File", new Panel())
         {
-            Text = "Vendor Integration File";
             Size = new Size(460, 140);
-            StartPosition = FormStartPosition.CenterParent;
-            FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, Height = 34 };
-            Button ok = new Button { Text = "OK", DialogResult = DialogResult.OK };
-            Button cancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel };
-            buttons.Controls.Add(cancel);
-            buttons.Controls.Add(ok);
-            Controls.Add(txtFileName);
-            Controls.Add(lblPurchaseOrder);
-            Controls.Add(buttons);
-            AcceptButton = ok;
-            CancelButton = cancel;
+            Controls[0].Controls.Add(txtFileName);
+            Controls[0].Controls.Add(lblPurchaseOrder);
         }
 
         public void Initialize(string PurchaseOrderNumber, string FileName)

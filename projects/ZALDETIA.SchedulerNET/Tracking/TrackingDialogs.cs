@@ -11,17 +11,18 @@ using ZALDETIA.TrackingShared;
 // part): the small dialogs the tracking window opens, built in code, OK and Cancel closing them.
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The dialogs' common layout: the content filling the form over an OK and a Cancel button.</summary>
+    /// <summary>The dialogs' common layout (the tracking and purchasing dialogs): the content filling the form over an OK and a Cancel button.</summary>
     public class TrackingDialog : Form
     {
+        protected readonly FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, Height = 34, FlowDirection = FlowDirection.RightToLeft };
+        protected readonly Button btnOK = new Button { Text = "OK", DialogResult = DialogResult.OK, Name = "btnOK" };
+
         protected TrackingDialog(string Title, Control Content)
         {
             Text = Title;
             StartPosition = FormStartPosition.CenterParent;
             Size = new Size(420, 320);
-            FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, Height = 34, FlowDirection = FlowDirection.RightToLeft };
             Button btnCancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel, Name = "btnCancel" };
-            Button btnOK = new Button { Text = "OK", DialogResult = DialogResult.OK, Name = "btnOK" };
             buttons.Controls.Add(btnCancel);
             buttons.Controls.Add(btnOK);
             AcceptButton = btnOK;
