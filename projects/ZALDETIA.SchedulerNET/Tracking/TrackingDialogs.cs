@@ -33,29 +33,29 @@ namespace ZALDETIA.SchedulerNET
         }
     }
 
-    /// <summary>The reason (from the back-order reasons) and comment for marking work orders back ordered.</summary>
+    /// <summary>The reason (from the back-order reasons) and comment for marking work orders back ordered, on 082's
+    /// BackOrderReasonControl, loaded as the shipment forms load it.</summary>
     public class FormBackOrderReason : TrackingDialog
     {
-        private readonly ComboBox cboReason = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Dock = DockStyle.Top, Name = "cboReason" };
-        private readonly TextBox txtComment = new TextBox { Multiline = true, Dock = DockStyle.Fill, Name = "txtComment" };
+        private readonly BackOrderReasonControl ctlReason;
 
-        public FormBackOrderReason() : base("Back Order Reason", new Panel())
+        public FormBackOrderReason() : base("Back Order Reason", new BackOrderReasonControl())
         {
-            Controls[0].Controls.Add(txtComment);
-            Controls[0].Controls.Add(cboReason);
+            ctlReason = (BackOrderReasonControl)Controls[0];
         }
 
         public void Initialize(BaseDataAccess da)
         {
-            DataTable reasons = da.LoadAllBackOrderReasons().Tables["BackOrderReasons"];
-            cboReason.DisplayMember = "Reason";
-            cboReason.ValueMember = "BackOrderReasonID";
-            cboReason.DataSource = reasons;
+            ctlReason.Initialize(da);
+            List<BackOrderReason> reasons = new List<BackOrderReason>();
+            foreach (DataRow dr in da.LoadAllBackOrderReasons().Tables["BackOrderReasons"].Rows)
+                reasons.Add(new BackOrderReason { BackOrderReasonID = Convert.ToInt32(dr["BackOrderReasonID"]), Reason = dr["Reason"].ToString() });
+            ctlReason.SetReasons(reasons);
         }
 
-        public int BackOrderReasonID { get { return cboReason.SelectedValue == null ? 0 : Convert.ToInt32(cboReason.SelectedValue); } }
+        public int BackOrderReasonID { get { return ctlReason.BackOrderReasonID; } }
 
-        public string BackOrderComment { get { return txtComment.Text; } }
+        public string BackOrderComment { get { return ctlReason.BackOrderComment; } }
     }
 
     /// <summary>A work order's comment as stored.</summary>
