@@ -611,7 +611,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
 				// Cut list reports need cut list rows; every other report type uses the assembly
 				// sequence rows.
-				if(Type == Convert.ToInt32(ReportType.CutList))
+				if(Type == Convert.ToInt32(SchedulerActiveReportTypes.CutList))
 					m_oDataAccess.GetAssemblySequenceCutListViewItemsWithPaging(oIView, alScheduleID, alAssemblySequenceID, "", viewFilterID);
 				else
 					m_oDataAccess.GetAssemblySequenceViewItemsWithPaging(oIView, alScheduleID, alAssemblySequenceID, "", viewFilterID);

@@ -13,6 +13,8 @@ namespace ZALDETIA.SchedulerNET
 	public class CutListRelease : System.Windows.Forms.UserControl
 	{
 		public System.Windows.Forms.ItemCheckEventHandler ItemCheck;
+		public event EventHandler ViewPaperwork;
+		public event EventHandler PrintPaperwork;
 
 		private System.Collections.ArrayList m_alCutLists;
 		private System.Collections.ArrayList m_CheckedItems = new ArrayList();

@@ -421,7 +421,7 @@ namespace ZALDETIA.SchedulerNET
     /// </summary>
     public enum ScheduleLinkType
     {
-        PaperWork = 1,
+        Paperwork = 1,
         Label = 2,
         Machine = 3,
         CutList = 4,

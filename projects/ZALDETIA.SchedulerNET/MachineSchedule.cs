@@ -4,13 +4,11 @@ namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
     /// Written from its callers (082's AddSchedule and ScheduleMachinesControl, 012's release); in no
-    /// part: a machine as a master schedule outputs to it, with the view its file is written from and
-    /// whether the release offers it checked.
+    /// part: a machine as a master schedule outputs to it, with the view its file is written from.
     /// </summary>
     public class MachineSchedule : Machine
     {
         public int ViewID { get; set; }
         public string ViewName { get; set; } = string.Empty;
-        public bool ReleaseDefault { get; set; }
     }
 }

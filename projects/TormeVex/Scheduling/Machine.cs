@@ -4,7 +4,8 @@ namespace TormeVex.Scheduling
 {
     /// <summary>
     /// A machine a schedule writes its output file for: the plug-in that writes it (Assembly and
-    /// Class), the output folders, file names and extensions, and the machine groups it is in.
+    /// Class), the output folders, file names and extensions, the machine groups it is in, and whether a
+    /// release offers it checked.
     /// </summary>
     public class Machine
     {
@@ -26,6 +27,7 @@ namespace TormeVex.Scheduling
         public string OverrideExt1 { get; set; } = string.Empty;
         public string OverrideExt2 { get; set; } = string.Empty;
         public bool UseViewDataSourceOnly { get; set; }
+        public bool ReleaseDefault { get; set; }
         public List<int> GroupIDs { get; set; }
     }
 }
