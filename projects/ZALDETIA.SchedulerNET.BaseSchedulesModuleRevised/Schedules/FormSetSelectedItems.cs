@@ -23,7 +23,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
         public string FormText { set { Text = value; } }
 
-        public new string Label { set { lblValue.Text = value; } }
+        public string Label { set { lblValue.Text = value; } }
 
         public int SelectedItems => (int)nudValue.Value;
     }
