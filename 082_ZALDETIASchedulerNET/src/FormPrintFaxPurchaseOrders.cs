@@ -182,6 +182,7 @@ namespace ZALDETIA.SchedulerNET {
                         }
                         POID = po.PONumber;
                         SONumberCombined = po.SONumber;
+                        SONumber = po.SONumber;
                         rmove = po;
                     }
                 }
@@ -310,7 +311,7 @@ namespace ZALDETIA.SchedulerNET {
                 InstallPath = this.GetType().Assembly.Location;
                 // This keeps only the directory of the running assembly. For example,
                 // "...\bin\App.exe" becomes "...\bin".
-                InstallPath = InstallPath.Substring(0, InstallPath.LastIndexOf("\\"));
+                InstallPath = InstallPath.Substring(0, InstallPath.LastIndexOf(System.IO.Path.DirectorySeparatorChar));
 
                 try {
                     PurchasingReportingLogicRevised clsPRR = new PurchasingReportingLogicRevised(m_oDataAccess, POList, InstallPath, m_oDataAccess.SchedulerConfiguration, m_oAppObject);

@@ -116,10 +116,10 @@ namespace ZALDETIA.SchedulerNET
             hpHelpProvider.SetHelpNavigator(this, HelpNavigator.Topic);
             hpHelpProvider.SetShowHelp(this, true);
 
-            // Keeps only the folder that holds this assembly by cutting at the last backslash. The
-            // folder is passed to the report printing logic.
+            // Keeps only the folder that holds this assembly by cutting at the last directory
+            // separator. The folder is passed to the report printing logic.
             sAppPath = this.GetType().Assembly.Location;
-            sAppPath = sAppPath.Substring(0, sAppPath.LastIndexOf("\\"));
+            sAppPath = sAppPath.Substring(0, sAppPath.LastIndexOf(System.IO.Path.DirectorySeparatorChar));
 
             m_clsAppObject = clsAppObject;
             SetUserSecurity();
@@ -601,8 +601,12 @@ namespace ZALDETIA.SchedulerNET
                     }
                     else
                     {
+                        // The run before this one gets its joined SO numbers.
+                        if (poInfo != null && strSO.Length > 0)
+                            poInfo.SONumber = strSO;
                         prevVal = item.PONumber;
                         strSO = item.SONumber;
+                        lastSO = item.SONumber;
                         poInfo = item;
                     }
                 }

@@ -406,6 +406,8 @@ namespace ZALDETIA.SchedulerNET
         LoadShipment = ScanWorkOrderInShippment,
         PurchaseOrders = 21,
         FormPurchaseOrder = 22,
+        // 082's purchase order search keeps its filters under this key.
+        BuildProject = 23,
     }
 
     public enum ScheduleControlSource
@@ -517,6 +519,8 @@ namespace ZALDETIA.SchedulerNET
         PaperworkOnly = 51,
         // 283's tracking window offers an assembly's paperwork reports under this type.
         AssemblyPaperwork,
+        // 082's purchase order search prints the orders' parts with the reports of this type.
+        PurchasePart = 53,
     }
 
     /// <summary>

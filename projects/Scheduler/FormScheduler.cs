@@ -55,6 +55,19 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Schedules", "Monitor Complete Queue", () => { FormMonitorCompleteQueue form = new FormMonitorCompleteQueue(); form.Initialize(m_oDataAccess); return form; });
             AddScreen("Schedules", "Work Calendar", () => { FormWorkCalendar form = new FormWorkCalendar(); form.Initialize(m_oDataAccess); return form; });
             AddScreen("Schedules", "Data Archive", () => new FormDataArchive(m_oDataAccess, m_oConfig));
+            AddScreen("Purchasing", "Purchase Orders", () =>
+            {
+                FormPurchaseOrderSearch search = new FormPurchaseOrderSearch(Icon, m_oDataAccess, m_oConfig, m_oAppObject);
+                // The search asks for the order to show; the editor opens beside it, and the search refreshes when it closes with OK.
+                search.DisplayPurchaseOrder += info =>
+                {
+                    FormEditPurchaseOrder editor = new FormEditPurchaseOrder(Icon, m_oAppObject, m_oDataAccess);
+                    editor.Initialize(info.PurchaseOrderID, info.IsStock, info.IsInternalRequisition, info.SelectedVendor, info.SelectedLocation, info.PurchasedPartsGroups, info.InventoryItems);
+                    editor.Show(search);
+                    return editor;
+                };
+                return search;
+            });
             AddScreen("Purchasing", "Landed Cost Templates", () => { FormLandedCostTemplates form = new FormLandedCostTemplates(); form.Initialize(m_oDataAccess, m_oAppObject, Icon); return form; });
             AddScreen("Purchasing", "Vendor Discount Templates", () => { FormVendorDiscountTemplates form = new FormVendorDiscountTemplates(); form.Initialize(m_oDataAccess, Icon); return form; });
             AddScreen("Purchasing", "Free On Board", () => new FormFreeOnBoard(Icon, m_oAppObject, m_oConfig, m_oDataAccess));

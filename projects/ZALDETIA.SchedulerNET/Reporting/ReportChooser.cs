@@ -16,6 +16,8 @@ namespace ZALDETIA.SchedulerNET
         public delegate void OnPrintReportsHandler(ArrayList Reports);
         public delegate void OnViewReportHandler(IActiveReport Report);
         public delegate void OnFaxReportsHandler(ArrayList Faxes);
+        /// <summary>Sends the chosen reports each order's own way (print, fax, e-mail or vendor file); 082's print/fax list.</summary>
+        public delegate bool OnSendReportsHandler(ArrayList Reports);
 
         public event OnPrintReportsHandler PrintReports;
         public event OnViewReportHandler ViewReport;
@@ -23,6 +25,7 @@ namespace ZALDETIA.SchedulerNET
         public delegate void OnViewReportHandlerObject(object Report);
         public event OnViewReportHandlerObject ViewReportObject;
         public event OnFaxReportsHandler FaxReports;
+        public event OnSendReportsHandler SendReports;
 
         private readonly CheckedListBox lstReports = new CheckedListBox { Dock = DockStyle.Fill, CheckOnClick = true };
         private readonly FlowLayoutPanel pnlButtons = new FlowLayoutPanel { Dock = DockStyle.Bottom, Height = 36, FlowDirection = FlowDirection.RightToLeft };
@@ -47,7 +50,7 @@ namespace ZALDETIA.SchedulerNET
                 AddButton("Fax", (s, e) => { faxReports(false); DialogResult = DialogResult.OK; });
             if (AllowPrint)
             {
-                AddButton("Print", (s, e) => { printReports(false); DialogResult = DialogResult.OK; });
+                m_btnPrint = AddButton("Print", (s, e) => { if (m_bSend) sendReports(); else printReports(false); DialogResult = DialogResult.OK; });
                 AddButton("View", (s, e) => ViewSelected());
             }
         }
@@ -58,11 +61,31 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Whether a report was only viewed, neither printed nor faxed.</summary>
         public bool IsViewed { get; private set; }
 
-        private void AddButton(string Caption, EventHandler Click)
+        private Button m_btnPrint;
+        private bool m_bSend;
+
+        private Button AddButton(string Caption, EventHandler Click)
         {
             Button button = new Button { Text = Caption, AutoSize = true };
             button.Click += Click;
             pnlButtons.Controls.Add(button);
+            return button;
+        }
+
+        /// <summary>The Print button becomes Send: the checked reports go to the SendReports handlers.</summary>
+        public void SetButtonToSend()
+        {
+            m_bSend = true;
+            if (m_btnPrint != null)
+                m_btnPrint.Text = "Send";
+        }
+
+        private void sendReports()
+        {
+            IsViewed = false;
+            ArrayList reports = Chosen(false);
+            if (reports.Count > 0 && SendReports != null)
+                SendReports(reports);
         }
 
         /// <summary>The checked reports, or every report when All.</summary>

@@ -1,0 +1,54 @@
+using System;
+using System.Data;
+using TormeVex;
+using TormeVex.Inventory;
+
+namespace ZALDETIA.SchedulerNET
+{
+    /// <summary>Written from its callers (082's FormPurchaseOrderSearch and FormPrintFaxPurchaseOrders); in no part. The purchase order search's calls.</summary>
+    public partial class BaseDataAccess
+    {
+        /// <summary>The orders the criteria find: a row per order and sales order pair, grouped by PO number.</summary>
+        public virtual POLimitedInfoList SearchForPONumber(POSearchData Search)
+        {
+            POLimitedInfoList orders = new POLimitedInfoList();
+            orders.AddRange(FillList<POLimitedInfo>(Query("SearchForPONumber", "@PONumber", Search.PONumber, "@SONumber", Search.SONumber,
+                "@WONumber", Search.WONumber, "@PartNumber", Search.PartNumber, "@Comment", Search.Comment, "@POComment", Search.POComment,
+                "@VendorInvoiceNumber", Search.VendorInvoiceNumber, "@VendorShipment", Search.VendorShipment, "@ClientName", Search.ClientName,
+                "@ClientNumber", Search.ClientNumber, "@Status", (int?)Search.SearchStatus, "@PurchaseOrderType", (int)Search.PurchaseOrderType,
+                "@BranchID", Search.BranchID, "@VendorID", Search.VendorID, "@StartDate", DateOrNull(Search.StartDate), "@EndDate", DateOrNull(Search.EndDate),
+                "@ExpectedStartDate", DateOrNull(Search.ExpectedStartDate), "@ExpectedEndDate", DateOrNull(Search.ExpectedEndDate),
+                "@HoldStartDate", DateOrNull(Search.HoldStartDate), "@HoldEndDate", DateOrNull(Search.HoldEndDate), "@Outstanding", (int)Search.IsOutstanding,
+                "@ParentBranchIDs", Search.ParentBranchID, "@ShippingBranchIDs", Search.ShippingBranches, "@ManufacturingBranchIDs", Search.ManufacturingBranches,
+                "@AwaitingAcceptance", Search.AwaitingAcceptance, "@Confirmed", Search.Confirmed, "@IsSent", Search.IsSent, "@POMethod", (int?)Search.POMethod,
+                "@ExcludeNonePOMethod", Search.ExcludeNonePOMethod, "@FilterCancelled", Search.FilterCancelled)));
+            return orders;
+        }
+
+        private static object DateOrNull(DateTime Date)
+        {
+            return Date == DateTime.MinValue ? (object)null : Date;
+        }
+
+        public virtual VendorLimitedInfoList GetAllVendorsLimitedInfo()
+        {
+            VendorLimitedInfoList vendors = new VendorLimitedInfoList();
+            vendors.AddRange(FillList<VendorLimitedInfo>(Query("GetAllVendorsLimitedInfo")));
+            return vendors;
+        }
+
+        /// <summary>The branches of GetBranches as named IDs.</summary>
+        public virtual NameIntList GetAllBranches()
+        {
+            NameIntList branches = new NameIntList();
+            foreach (DataRow row in GetBranches().Rows)
+                branches.Add(new NameInt { ID = Convert.ToInt32(row["BranchID"]), Name = Convert.ToString(row["Name"]) });
+            return branches;
+        }
+
+        public virtual bool IsPurchaseOrderForInternalRequisition(int PurchaseOrderID)
+        {
+            return Convert.ToBoolean(Scalar("IsPurchaseOrderForInternalRequisition", "@PurchaseOrderID", PurchaseOrderID) ?? false);
+        }
+    }
+}
