@@ -475,7 +475,7 @@ namespace ZALDETIA.SchedulerNET
                                 string connectStr = m_oSchedulerConfig.FENMEROConnectionString;
                                 foreach (LockInfo li in purchasedPartLocks)
                                 {
-                                    IxraRa.ReleaseLock(connectStr, li.LockID);
+                                    IxraRa.ReleaseLock(connectStr, li.LockID, m_oSchedulerConfig.UseFENMEROSchema);
                                 }
                             }
                         }
