@@ -305,7 +305,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 {
                     MasterScheduleList oMasterScheduleList = m_oBaseDataAccess.GetRelatedSchedulesCount(m_oCurrentMasterSchedule.ScheduleID);
                     // Kept in m_oChildAssemblies and exposed through ChildAssemblies.
-                    m_oChildAssemblies = m_oBaseDataAccess.GetAssemblySequenceForRelatedSchedule(AssemblyStatus.Unscheduled, oMasterScheduleList, alViewItems);
+                    m_oChildAssemblies = m_oBaseDataAccess.GetAssemblySequenceForRelatedSchedule(AssemblyStatus.NotScheduled, oMasterScheduleList, alViewItems);
                     HashSet<string> hsAssmScheduleIDs = new HashSet<string>();
 
                     for (int i = 0; i < alAssmSeqIDs.Count; i++)
@@ -563,7 +563,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     if (m_bEnableChangeStartWarning)
                     {
                         MasterScheduleList oMasterScheduleList = m_oBaseDataAccess.GetRelatedSchedulesCount(m_oCurrentMasterSchedule.ScheduleID);
-                        m_oChildAssemblies = m_oBaseDataAccess.GetAssemblySequenceForRelatedSchedule(AssemblyStatus.Unscheduled, oMasterScheduleList, alViewItems);
+                        m_oChildAssemblies = m_oBaseDataAccess.GetAssemblySequenceForRelatedSchedule(AssemblyStatus.NotScheduled, oMasterScheduleList, alViewItems);
                         DateTime dtStartForCompare = DateTime.Now;
                         DateTime dtEndDateTime = DateTime.Now;
                         int iDuration = 0;

@@ -666,7 +666,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised {
 				if (items.Count > 0) {
 					AssemblyToScheduleViewTag tag = (AssemblyToScheduleViewTag)items[0];
 					byte WOViewType = 2;
-					planShipDate = m_oDataAccess.GetDateValueFromData(tag.SequenceID.ToString(), WOViewType, FilterTypeDateSchedule.PlannedShipDate);
+					planShipDate = m_oDataAccess.GetDateValueFromData(tag.SequenceID.ToString(), WOViewType, FilterTypeDateSchedule.PlanShipDate);
 				}
 
 				FormChangeCompletion frmChangePlanShipDate = new FormChangeCompletion(this.ParentForm.Icon,
@@ -714,7 +714,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised {
 					if (workOrdersWithDifferentShipDate.Count > 0) {
 						m_oDataAccess.UpdateDateValueFromData(items, m_eCurrentViewType,
 							frmChangePlanShipDate.SelectedDate,
-							FilterTypeDateSchedule.PlannedShipDate,
+							FilterTypeDateSchedule.PlanShipDate,
 							frmChangePlanShipDate.CommunicationNotes);
 					}
 
@@ -1072,7 +1072,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised {
 						frmViewInventory.DisplayPurchaseOrder += new DisplayPurchaseOrderHandler(
 							OnDisplayPurchaseOrder);
 
-						frmViewInventory.Initialize(oInstanceID.ToString(), m_oConfig, m_oDataAccess, MasterScheduleID, m_clsAppObject);
+						frmViewInventory.Initialize(oInstanceID, m_oConfig, m_oDataAccess, MasterScheduleID, m_clsAppObject);
 						frmViewInventory.AppObject = m_clsAppObject;
 						frmViewInventory.Icon = this.ParentForm.Icon;
 

@@ -146,6 +146,8 @@ namespace ZALDETIA.SchedulerNET
         Credit = CreditMemo,
         Creditmemo = CreditMemo,
         SHIPPING = Shippping,
+        // 012's capacity screen's tab preference.
+        CapacityTab = 9,
     }
 
     public enum DataDefinitionRecordPattern

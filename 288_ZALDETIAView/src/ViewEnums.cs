@@ -364,6 +364,8 @@ namespace ZALDETIA.View
         PurchasedPart,
         // 082's container list reads its container fields (set as Container) under this name.
         TextField = Container,
+        // 012's capacity screen: its custom assembly instruction columns.
+        AssemblyInstruction = 30,
     }
 
     /// <summary>
@@ -458,6 +460,8 @@ namespace ZALDETIA.View
         SchedulerView = 11,
         ALL = 12,
         Report = 13,
+        // 012's capacity screen: its sales order view.
+        SalesOrder = 14,
     }
 
     /// <summary>

@@ -14,7 +14,7 @@ namespace ZALDETIA.TrackingShared
     /// calls, with their values as parameters; rows fill the model by column name. Against no
     /// server a call fails with the SqlException of its connection, which the caller reports.
     /// </summary>
-    public class TrackingDataAccess
+    public partial class TrackingDataAccess
     {
         private readonly string m_sConnectionString;
         private readonly int m_iCommandTimeOut;
