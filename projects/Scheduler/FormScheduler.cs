@@ -52,6 +52,7 @@ namespace ZALDETIA.SchedulerNET
             Application.ThreadException -= ShowThreadException;
             Application.ThreadException += ShowThreadException;
 
+            AddScreen("Schedules", "Capacity", () => { BaseSchedulesModuleRevised.MainCapacityControl control = new BaseSchedulesModuleRevised.MainCapacityControl(); control.Initialize(m_oAppObject, m_oDataAccess, m_oConfig, true); return control; });
             AddScreen("Schedules", "Monitor Complete Queue", () => { FormMonitorCompleteQueue form = new FormMonitorCompleteQueue(); form.Initialize(m_oDataAccess); return form; });
             AddScreen("Schedules", "Work Calendar", () => { FormWorkCalendar form = new FormWorkCalendar(); form.Initialize(m_oDataAccess); return form; });
             AddScreen("Schedules", "Data Archive", () => new FormDataArchive(m_oDataAccess, m_oConfig));
