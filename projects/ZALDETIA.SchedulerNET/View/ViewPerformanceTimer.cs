@@ -21,9 +21,9 @@ namespace ZALDETIA.View
         {
         }
 
-        /// <summary>As above, for a block that works on the view; the message counts its items, and names the details when there are any.</summary>
+        /// <summary>As above, for a block that works on the view (null before the capacity screen's first search: no items); the message counts its items, and names the details when there are any.</summary>
         public ViewPerformanceTimer(string MethodName, string Message, IView View, object Details)
-            : this(MethodName, Message + " (" + View.ViewItems.Count + " items" + (Details == null ? string.Empty : ", " + Details) + ")")
+            : this(MethodName, Message + " (" + (View == null ? 0 : View.ViewItems.Count) + " items" + (Details == null ? string.Empty : ", " + Details) + ")")
         {
         }
 
