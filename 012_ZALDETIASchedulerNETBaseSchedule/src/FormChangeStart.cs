@@ -159,7 +159,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             // is given, the picker keeps its own default and the baseline becomes now.
             if (startDate != DateTime.MinValue)
             {
-                dtStartDate.Text = startDate.ToString();
+                dtStartDate.Value = startDate;
                 dtInitialStartDate = startDate;
             }
             else

@@ -1367,7 +1367,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised {
 					bool pullFromFound = false;
 					bool columnTypeFound = false;
 
-					assemInstr.FieldType = ViewFieldType.AssemblyInstruction;
+					assemInstr.FieldType = ViewFieldType.Instruction;
 
 					foreach (XmlNode childNode in child.ChildNodes) {
 						switch (childNode.Name) {

@@ -364,8 +364,6 @@ namespace ZALDETIA.View
         PurchasedPart,
         // 082's container list reads its container fields (set as Container) under this name.
         TextField = Container,
-        // 012's capacity screen: its custom assembly instruction columns.
-        AssemblyInstruction = 30,
     }
 
     /// <summary>

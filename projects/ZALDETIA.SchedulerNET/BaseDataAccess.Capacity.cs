@@ -83,7 +83,7 @@ namespace ZALDETIA.SchedulerNET
         public virtual void FillCapacityViewItems(IView View, DateTime StartDate, DateTime EndDate, CapacityReportDate DateType, int LaborPoolID, Dictionary<int, ViewField> AssemblyInstructions)
         {
             foreach (ViewField instruction in AssemblyInstructions.Values)
-                if (!View.Fields.Cast<ViewField>().Any(f => f.FieldType == ViewFieldType.AssemblyInstruction && f.BackendName == instruction.BackendName))
+                if (!View.Fields.Cast<ViewField>().Any(f => f.FieldType == ViewFieldType.Instruction && f.BackendName == instruction.BackendName))
                     View.Fields.Add(instruction);
             FillViewItems(View, Query("FillCapacityViewItems", "@StartDate", StartDate.Date, "@EndDate", EndDate.Date, "@DateType", (int)DateType, "@LaborPoolID", LaborPoolID,
                 "@AssemblyInstructions", string.Join(",", AssemblyInstructions.Values.Select(f => f.BackendName))), row => FillObject<AssemblyToScheduleViewTag>(row));

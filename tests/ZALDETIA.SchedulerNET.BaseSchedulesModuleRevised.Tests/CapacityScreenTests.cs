@@ -105,3 +105,60 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
         }
     }
 }
+
+namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
+{
+    /// <summary>012's change start dialog, as the capacity screen sets it up for a work order line, with the start date warning on.</summary>
+    public class ChangeStartTests
+    {
+        private class WorkOrderData : BaseDataAccess
+        {
+            public override TormeVex.Scheduling.WorkOrder GetWorkOrderByWorkOrderID(int WorkOrderID)
+            {
+                return new TormeVex.Scheduling.WorkOrder { WorkOrderID = WorkOrderID, PlanShipDate = new DateTime(2026, 3, 20) };
+            }
+        }
+
+        [Fact]
+        public void AStartWithinTheShipDateBufferIsRefusedAndAnEarlierOneIsTakenWithItsShiftAndDaysMoved()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "scheduler-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            SchedulerConfiguration config;
+            try
+            {
+                new Encryption().Encrypt("<scheduler><config EnableChangeStartWarning=\"true\" ShipDateBufferDays=\"3\" SchedulerChangeStartDateOptions=\"1\" /></scheduler>", Path.Combine(folder, "scheduler.config.enc"));
+                config = new SchedulerConfiguration(folder, "");
+            }
+            finally
+            {
+                Directory.Delete(folder, true);
+            }
+            NameIntList shifts = new NameIntList { new NameInt { ID = 1, Name = "Day" }, new NameInt { ID = 2, Name = "Night" } };
+            DateTime initial = new DateTime(2026, 3, 10, 8, 0, 0);
+
+            WorkOrderData data = new WorkOrderData();
+            data.Initialize("", "", "", Guid.Empty, config, null, "");
+            using (FormChangeStart form = new FormChangeStart())
+            {
+                form.Initialize(shifts, initial, 2, config, data, null, new clsApplicationObject { User = new clsUser() }, null,
+                    new List<IViewTag> { new WorkOrderViewTag { SequenceID = 41, WorkOrderID = 41 } }, new List<int> { 41 });
+                form.Show();
+                DateTimePicker start = (DateTimePicker)form.Controls.Find("dtStartDate", true)[0];
+                Button ok = (Button)form.Controls.Find("btnOK", true)[0];
+
+                start.Value = new DateTime(2026, 3, 17, 8, 0, 0);
+                Assert.Equal("Adjusting the start dates would cause one or more of the work order schedule start dates to occur on or after the work order plan ship date.",
+                    MessageBoxCloser.Run(() => ok.PerformClick()));
+                Assert.Equal(DialogResult.None, form.DialogResult);
+
+                start.Value = new DateTime(2026, 3, 16, 8, 0, 0);
+                ok.PerformClick();
+                Assert.Equal(DialogResult.OK, form.DialogResult);
+                Assert.Equal(new DateTime(2026, 3, 16, 8, 0, 0), form.StartDate);
+                Assert.Equal(6, form.DaysChanged);
+                Assert.Equal("Night", form.Shift.Name);
+            }
+        }
+    }
+}
