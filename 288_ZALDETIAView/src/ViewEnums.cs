@@ -458,6 +458,8 @@ namespace ZALDETIA.View
         SchedulerView = 11,
         ALL = 12,
         Report = 13,
+        // 012's capacity screen: its sales order view.
+        SalesOrder = 14,
     }
 
     /// <summary>
