@@ -392,5 +392,86 @@ namespace ZALDETIA.SchedulerNET.Tests
                 Assert.Equal(DialogResult.OK, form.DialogResult);
             }
         }
+
+        /// <summary>The scheduler database for the purchased lots form: the item's lots and one purchase order, with what the form saves.</summary>
+        private class LotData : RecordingDataAccess
+        {
+            public DataSet Lots = new DataSet();
+            public TormeVex.Purchasing.PurchaseOrder Order;
+
+            public override DataSet GetPurchaseLotsByItem(int ItemMasterID) { return Lots; }
+            public override void SavePurchaseLots(DataSet PurchaseLots) { Writes.Add("lots " + PurchaseLots.Tables["PurchaseLots"].GetChanges().Rows.Count); }
+            public override void UpdatePurchaseLotAverageCost(int ItemID, bool IncludeUnreceived) { Writes.Add("average cost of " + ItemID); }
+            public override TormeVex.Purchasing.PurchaseOrder LoadPurchaseOrder(int PurchaseOrderID, bool LoadLines) { return Order; }
+            public override void SavePurchaseOrder(TormeVex.Purchasing.PurchaseOrder PurchaseOrder, bool InternalRequisition) { Writes.Add("order " + PurchaseOrder.Status); }
+        }
+
+        private static LotData Lots(params object[][] Rows)
+        {
+            LotData data = new LotData();
+            data.Initialize("", "", "", Guid.Empty, RecordingDataAccess.Configured("").SchedulerConfiguration, new ZALDETIA.User.clsUser { UserID = Guid.NewGuid() }, "");
+            DataTable lots = data.Lots.Tables.Add("PurchaseLots");
+            foreach (string column in new[] { "ID", "PurchaseOrderID", "Status" })
+                lots.Columns.Add(column, typeof(int));
+            foreach (string column in new[] { "ReceivedQty", "StockQuantity", "StockQuantityUsed" })
+                lots.Columns.Add(column, typeof(decimal));
+            foreach (string column in new[] { "BranchID", "BranchName", "PurchaseOrderNumber", "InternalRequisitionNumber", "VendorInvoiceNumber", "DateTimeReceived", "LastModifiedUsername",
+                "ReceivedCost", "ReceivedServiceCost", "LandedCost", "TotalReceivedCost", "StockQuantityAvailable", "FirstInUsed", "LastInUsed", "LastModifiedUserID" })
+                lots.Columns.Add(column, typeof(object));
+            foreach (object[] row in Rows)
+                lots.Rows.Add(row);
+            lots.AcceptChanges();
+            return data;
+        }
+
+        [Fact]
+        public void AReceivedQuantityEditedOnTheEarliestLotIsSavedWithTheItemsAverageCostAndItsOrdersReceivedPartInTheOrdersUnits()
+        {
+            LotData data = Lots(new object[] { 9, 40, 0, 36m }, new object[] { 5, 40, 0, 12m });
+            TormeVex.Purchasing.PurchasedPartsGroup line = new TormeVex.Purchasing.PurchasedPartsGroup { ItemMasterID = 7, ConversionFactor = 12, Quantity = 5, PreviousQuantityReceived = 1 };
+            line.PurchasedParts.Add(new TormeVex.Purchasing.PurchasedPart());
+            data.Order = new TormeVex.Purchasing.PurchaseOrder();
+            data.Order.PurchasedPartsGroups.Add(line);
+
+            using (FormPurchaseLotsEdit form = new FormPurchaseLotsEdit())
+            {
+                form.Initialize(data, new InventoryItem { ItemID = 7 });
+                DataGridView grid = Find<DataGridView>(form, "dgvLots");
+                int received = grid.Columns["ReceivedQty"].Index;
+                System.ComponentModel.CancelEventArgs later = new DataGridViewCellCancelEventArgs(received, 0);
+                Call(form, "dgvLots_CellBeginEdit", later);
+                Assert.True(later.Cancel);
+                Call(form, "dgvLots_CellBeginEdit", new DataGridViewCellCancelEventArgs(received, 1));
+                grid[received, 1].Value = 36m;
+                Call(form, "dgvLots_CellEndEdit", new DataGridViewCellEventArgs(received, 1));
+                Call(form, "btnAccept_Click", EventArgs.Empty);
+
+                Assert.Equal(new[] { "lots 1", "average cost of 7", "order PARTIAL" }, data.Writes);
+                Assert.Equal(2, line.PurchasedParts[0].QuantityReceived);
+                Assert.Equal(DialogResult.OK, form.DialogResult);
+            }
+        }
+
+        [Fact]
+        public void ALotControlledItemsLotsAreNotSavedWhileTheirStockAtTheLocationsDiffersFromTheQuantityReceived()
+        {
+            LotData data = Lots(new object[] { 5, 40, 0, 10m, 6m, DBNull.Value, "1", "Main" }, new object[] { 5, 40, 0, 10m, 3m, DBNull.Value, "2", "Yard" });
+            InventoryItem item = new InventoryItem { ItemID = 7, LotStockDepletionType = LotStockDepletionType.FIFO };
+
+            using (FormPurchaseLotsEdit form = new FormPurchaseLotsEdit())
+            {
+                form.Initialize(data, item);
+                form.Show();
+                string refusal = MessageBoxCloser.Run(Find<Button>(form, "btnAccept").PerformClick);
+
+                Assert.Contains("must equal the sum of the Stock Qty", refusal);
+                Assert.Empty(data.Writes);
+            }
+        }
+
+        private static void Call(Form form, string handler, EventArgs e)
+        {
+            form.GetType().GetMethod(handler, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(form, new object[] { null, e });
+        }
     }
 }
