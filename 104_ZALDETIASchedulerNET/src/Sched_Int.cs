@@ -82,6 +82,7 @@ namespace ZALDETIA.SchedulerNET
         None = 0,
         Service = 1,
         Costing = 2,
+        BasedOn = 3,
     }
 
     /// <summary>
@@ -254,6 +255,7 @@ namespace ZALDETIA.SchedulerNET
         Location = Both,
         Assembly = 5,
         OpenForBusiness = 6,
+        Internal = 7,
     }
 
     /// <summary>
@@ -517,6 +519,7 @@ namespace ZALDETIA.SchedulerNET
         PaperworkOnly = 51,
         // 283's tracking window offers an assembly's paperwork reports under this type.
         AssemblyPaperwork,
+        ItemMaster = 53,
     }
 
     /// <summary>
@@ -585,6 +588,7 @@ namespace ZALDETIA.SchedulerNET
         WeeklyUsage = 1,
         Forecasting = 2,
         Dashboard = 3,
+        ReorderDashboard = 4,
     }
 
     public enum ShipDateCheckTypes

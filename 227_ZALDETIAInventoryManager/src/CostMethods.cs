@@ -9,6 +9,12 @@ namespace ZALDETIA.InventoryManager
         FIFO,
         LIFO,
         Average,
-        BOM
+        BOM,
+        Standard = 5,
+        MultilevelBOM = 6,
+        PurchaseLotAverageCost = 7,
+        PurchaseLotFIFO = 8,
+        PurchaseLotLIFO = 9,
+        ItemMasterBom = 10
     }
 }

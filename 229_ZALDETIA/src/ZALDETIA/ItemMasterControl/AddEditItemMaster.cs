@@ -498,8 +498,8 @@ namespace ZALDETIA.ItemMasterControl
         private string GetOverheadMethodString(OverheadMethod overheadMethod)
         {
             var overheadMethodTypes = new Dictionary<OverheadMethod, string>();
-            overheadMethodTypes[OverheadMethod.Labor] = "Labor";
-            overheadMethodTypes[OverheadMethod.Material] = "Material";
+            overheadMethodTypes[OverheadMethod.LaborOnly] = "Labor";
+            overheadMethodTypes[OverheadMethod.MaterialOnly] = "Material";
             overheadMethodTypes[OverheadMethod.Both] = "Both";
             overheadMethodTypes[OverheadMethod.Manual] = "Manual";
 
