@@ -16,18 +16,13 @@ namespace ZALDETIA.SchedulerNET
                 "@WONumber", Search.WONumber, "@PartNumber", Search.PartNumber, "@Comment", Search.Comment, "@POComment", Search.POComment,
                 "@VendorInvoiceNumber", Search.VendorInvoiceNumber, "@VendorShipment", Search.VendorShipment, "@ClientName", Search.ClientName,
                 "@ClientNumber", Search.ClientNumber, "@Status", (int?)Search.SearchStatus, "@PurchaseOrderType", (int)Search.PurchaseOrderType,
-                "@BranchID", Search.BranchID, "@VendorID", Search.VendorID, "@StartDate", DateOrNull(Search.StartDate), "@EndDate", DateOrNull(Search.EndDate),
-                "@ExpectedStartDate", DateOrNull(Search.ExpectedStartDate), "@ExpectedEndDate", DateOrNull(Search.ExpectedEndDate),
-                "@HoldStartDate", DateOrNull(Search.HoldStartDate), "@HoldEndDate", DateOrNull(Search.HoldEndDate), "@Outstanding", (int)Search.IsOutstanding,
+                "@BranchID", Search.BranchID, "@VendorID", Search.VendorID, "@StartDate", NullDate(Search.StartDate), "@EndDate", NullDate(Search.EndDate),
+                "@ExpectedStartDate", NullDate(Search.ExpectedStartDate), "@ExpectedEndDate", NullDate(Search.ExpectedEndDate),
+                "@HoldStartDate", NullDate(Search.HoldStartDate), "@HoldEndDate", NullDate(Search.HoldEndDate), "@Outstanding", (int)Search.IsOutstanding,
                 "@ParentBranchIDs", Search.ParentBranchID, "@ShippingBranchIDs", Search.ShippingBranches, "@ManufacturingBranchIDs", Search.ManufacturingBranches,
                 "@AwaitingAcceptance", Search.AwaitingAcceptance, "@Confirmed", Search.Confirmed, "@IsSent", Search.IsSent, "@POMethod", (int?)Search.POMethod,
                 "@ExcludeNonePOMethod", Search.ExcludeNonePOMethod, "@FilterCancelled", Search.FilterCancelled)));
             return orders;
-        }
-
-        private static object DateOrNull(DateTime Date)
-        {
-            return Date == DateTime.MinValue ? (object)null : Date;
         }
 
         public virtual VendorLimitedInfoList GetAllVendorsLimitedInfo()
