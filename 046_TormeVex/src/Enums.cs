@@ -611,6 +611,8 @@ namespace TormeVex
         Services = ServiceOrder,
         // 032's client form reads the quoting preferences from the main (window and door) configurator.
         Quoting = WindowAndDoor,
+        // 117's internal requisition quote makes its lines of this type.
+        CSharp = 82,
     }
 
     public enum ContactShippingRequiredField

@@ -256,6 +256,7 @@ namespace ZALDETIA.SchedulerNET
         Location = Both,
         Assembly = 5,
         OpenForBusiness = 6,
+        Internal = 7,
     }
 
     /// <summary>
@@ -523,6 +524,7 @@ namespace ZALDETIA.SchedulerNET
         AssemblyPaperwork,
         // 082's purchase order search prints the orders' parts with the reports of this type.
         PurchasePart = 53,
+        ItemMaster = 54,
     }
 
     /// <summary>

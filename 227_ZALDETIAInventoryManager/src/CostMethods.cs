@@ -9,6 +9,11 @@ namespace ZALDETIA.InventoryManager
         FIFO,
         LIFO,
         Average,
-        BOM
+        BOM,
+        Standard = 5,
+        MultilevelBOM = 6,
+        PurchaseLotAverageCost = 7,
+        PurchaseLotFIFO = 8,
+        PurchaseLotLIFO = 9
     }
 }

@@ -9,6 +9,9 @@ namespace ZALDETIA.InventoryManager
 		None,  //0
 		MRP,  //1
 		KanBan,  //2
-		All  //3
+		All,  //3
+		NONE = 4,
+		KANBAN = 5,
+		SpecialOrder = 6
 	}
 }

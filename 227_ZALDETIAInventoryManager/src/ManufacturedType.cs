@@ -9,6 +9,8 @@ namespace ZALDETIA.InventoryManager
         MTS = 0, 
         MTO = 1,
         Manufactured,
-        Neither
+        Neither,
+        Unknown = 4,
+        Internal = 5
     }
 }

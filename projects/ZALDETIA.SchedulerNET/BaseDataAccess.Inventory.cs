@@ -267,10 +267,10 @@ namespace ZALDETIA.SchedulerNET
             Execute("UpdatePurchaseLotAverageCost", "@ItemID", ItemID, "@ReceivedDate", ReceivedDate, "@ReceivedQuantity", ReceivedQuantity);
         }
 
-        /// <summary>Recomputes the item's average cost from its purchase lots (all of them, or the received ones).</summary>
-        public virtual void UpdatePurchaseLotAverageCost(int ItemID, bool IncludeUnreceived)
+        /// <summary>Recomputes the item's average cost from its purchase lots (all of them, or the received ones) and returns it.</summary>
+        public virtual object UpdatePurchaseLotAverageCost(int ItemID, bool IncludeUnreceived)
         {
-            Execute("UpdatePurchaseLotAverageCostForItem", "@ItemID", ItemID, "@IncludeUnreceived", IncludeUnreceived);
+            return Scalar("UpdatePurchaseLotAverageCostForItem", "@ItemID", ItemID, "@IncludeUnreceived", IncludeUnreceived);
         }
 
         public virtual DataTable GetVendor(string VendorID)

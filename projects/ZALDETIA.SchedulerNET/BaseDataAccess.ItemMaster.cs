@@ -2,10 +2,13 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
+using System.Linq;
+using TormeVex;
+using ZALDETIA.InventoryManager;
 
 namespace ZALDETIA.SchedulerNET
 {
-    /// <summary>The scheduler data access's calls for the item master's forecasting, counts and transfers.</summary>
+    /// <summary>The scheduler data access's calls for the item master's forecasting, counts and transfers, and its editor's (written from their callers).</summary>
     public partial class BaseDataAccess
     {
         /// <summary>
@@ -73,6 +76,160 @@ namespace ZALDETIA.SchedulerNET
         public virtual DataTable GetInventoryTransferForPrinting(int InventoryTransferID)
         {
             return Query("GetInventoryTransferForPrinting", "@InventoryTransferID", InventoryTransferID);
+        }
+
+        // The item master editor's calls (229's AddEditItemMaster, its location tabs and dialogs).
+        /// <summary>The item's labor, overhead and material costing (a new costing when it has none).</summary>
+        public virtual clsLaborCosting GetLaborCosting(int ItemMasterID)
+        {
+            DataTable table = Query("GetLaborCosting", "@ItemMasterID", ItemMasterID);
+            return table.Rows.Count == 0 ? new clsLaborCosting() : FillObject<clsLaborCosting>(table.Rows[0]);
+        }
+
+        public virtual void SaveLaborCosting(clsLaborCosting LaborCosting, int ItemMasterID)
+        {
+            Execute("SaveLaborCosting", "@ItemMasterID", ItemMasterID, "@MaterialCost", LaborCosting.MaterialCost, "@LaborCost", LaborCosting.LaborCost,
+                "@OverheadCost", LaborCosting.OverheadCost, "@OverheadPercentage", LaborCosting.OverheadPercentage, "@OverheadCostMethod", (byte)LaborCosting.OverheadCostMethod);
+        }
+
+        /// <summary>Whether an item master already has the code.</summary>
+        public virtual bool IsPartCodeExist(string Code)
+        {
+            return Convert.ToInt32(Scalar("IsPartCodeExist", "@Code", Code) ?? 0) > 0;
+        }
+
+        public virtual List<string> GetCategories()
+        {
+            return Query("GetItemMasterCategories").Rows.Cast<DataRow>().Select(row => Convert.ToString(row[0])).ToList();
+        }
+
+        public virtual List<string> GetAvailablePlanners()
+        {
+            return Query("GetAvailablePlanners").Rows.Cast<DataRow>().Select(row => Convert.ToString(row[0])).ToList();
+        }
+
+        public virtual List<InventoryItemType> GetItemTypesToList()
+        {
+            return FillList<InventoryItemType>(Query("GetItemTypes"));
+        }
+
+        /// <summary>Whether the signed-in user may use the PK tools (the parts tree).</summary>
+        public virtual bool UserCanAccessPKTools
+        {
+            get { return User != null && Convert.ToBoolean(Scalar("UserCanAccessPKTools", "@UserID", User.UserID) ?? false); }
+        }
+
+        /// <summary>The brands (BrandID, DisplayName, BrandStatus), the inactive ones too when asked.</summary>
+        public virtual DataSet GetAllBrands(bool ActiveOnly)
+        {
+            return QuerySet("GetAllBrands", "@ActiveOnly", ActiveOnly);
+        }
+
+        /// <summary>The resell discounts (DiscountID, DisplayName).</summary>
+        public virtual DataTable GetDiscounts()
+        {
+            return Query("GetDiscounts");
+        }
+
+        public virtual InventoryItemLimitedInfo GetInventoryItemLimitedInfo(int ItemMasterID)
+        {
+            DataTable table = Query("GetInventoryItemLimitedInfo", "@ItemMasterID", ItemMasterID);
+            return table.Rows.Count == 0 ? null : FillObject<InventoryItemLimitedInfo>(table.Rows[0]);
+        }
+
+        public virtual bool ItemHasAnyPurchaseLots(int ItemMasterID)
+        {
+            return Convert.ToInt32(Scalar("ItemHasAnyPurchaseLots", "@ItemMasterID", ItemMasterID) ?? 0) > 0;
+        }
+
+        /// <summary>The multi-level bills of a BOM's XML (read here, no server call).</summary>
+        public virtual List<MultilevelBomWrapper> GetMultiLevelBomFromXml(string BomXml)
+        {
+            return MultilevelBom.GetMultilevelBillOfMaterialsForLine(BomXml);
+        }
+
+        /// <summary>The cost of the item's multi-level BOM: its parts' costs as the server maps them.</summary>
+        public virtual double GetItemMasterBomPartMappingCost(string Code, string BomXml)
+        {
+            return Convert.ToDouble(Scalar("GetItemMasterBomPartMappingCost", "@Code", Code, "@BomXml", BomXml) ?? 0.0);
+        }
+
+        public virtual void UpdateItemMasterBomPartMapping(string Code, string BomXml)
+        {
+            Execute("UpdateItemMasterBomPartMapping", "@Code", Code, "@BomXml", BomXml);
+        }
+
+        public virtual void RemoveBomPartMapping(string Code)
+        {
+            Execute("RemoveBomPartMapping", "@Code", Code);
+        }
+
+        public virtual void UpdatePurchaseLotUsageAndLifoFifoCost(int ItemMasterID, int PurchaseLotID, bool IncludeUnreceived)
+        {
+            Execute("UpdatePurchaseLotUsageAndLifoFifoCost", "@ItemMasterID", ItemMasterID, "@PurchaseLotID", PurchaseLotID, "@IncludeUnreceived", IncludeUnreceived);
+        }
+
+        /// <summary>The item's cost history row of the cost method in force at the date (a Cost column).</summary>
+        public virtual DataSet GetItemMasterCostHistoryItem(int ItemMasterID, CostMethods CostMethod, DateTime AsOf)
+        {
+            return QuerySet("GetItemMasterCostHistoryItem", "@ItemMasterID", ItemMasterID, "@CostMethod", (byte)CostMethod, "@AsOf", AsOf);
+        }
+
+        public virtual void DeleteItemLocation(int ItemMasterID, int BranchID)
+        {
+            Execute("DeleteItemLocation", "@ItemMasterID", ItemMasterID, "@BranchID", BranchID);
+        }
+
+        /// <summary>Sets the item's scrap quantity at every location to 0.</summary>
+        public virtual void ResetScrapQuantity(int ItemMasterID)
+        {
+            Execute("ResetScrapQuantity", "@ItemMasterID", ItemMasterID);
+        }
+
+        /// <summary>The item's sub locations with stock (the label's).</summary>
+        public virtual List<SubLocationForItem> GetSubLocationsForItem(int ItemMasterID)
+        {
+            return FillList<SubLocationForItem>(Query("GetSubLocationsForItem", "@ItemMasterID", ItemMasterID, "@IncludeEmpty", false));
+        }
+
+        // 117's InventoryBusinessLogic (the internal requisition's quote).
+        /// <summary>The date less the days and hours; DateTime.MinValue when the date is unset or the result falls outside the calendar.</summary>
+        public virtual DateTime SafeSubtractDate(DateTime Date, int Days, int Hours)
+        {
+            if (Date == DateTime.MinValue) return DateTime.MinValue;
+            try { return Date.AddDays(-Days).AddHours(-Hours); }
+            catch (ArgumentOutOfRangeException) { return DateTime.MinValue; }
+        }
+
+        public virtual void UpdateInternalRequisitionPartLineItemID(string IRNumber, InventoryItem Item, Guid LineItemID, Guid LineItemMasterID, SqlConnection Connection)
+        {
+            Procedure(Connection, "UpdateInternalRequisitionPartLineItemID", "@IRNumber", IRNumber, "@ItemMasterID", Item.ItemID,
+                "@LineItemID", LineItemID, "@LineItemMasterID", LineItemMasterID).ExecuteNonQuery();
+        }
+
+        public virtual void UpdateQuoteStatusToPending(string QuoteID, SqlConnection Connection)
+        {
+            Procedure(Connection, "UpdateQuoteStatusToPending", "@QuoteID", QuoteID).ExecuteNonQuery();
+        }
+
+        /// <summary>Adjusts an item's quantities at a location and records the transaction, in the form 117's requisition
+        /// calls: its quantities (reserved, on hand, available, committed, WIP, on order, scrap), the quote line it orders
+        /// and the requisition, on the connection given.</summary>
+        public virtual void UpdateItemLocationAndInventoryTransaction(int ItemMasterID, int BranchID, double ReservedQuantityAdjustment,
+            double OnHandQuantityAdjustment, double AvailableQuantityAdjustment, double CommittedQuantityAdjustment, double WIPQuantityAdjustment,
+            double OrderedQuantityAdjustment, double ScrapQuantityAdjustment, string Comment, int? WorkOrderInstanceID, int? POInventoryInstanceID,
+            int? ContainerID, int? LinkedContainerID, Guid? LineItemID, Guid? LineItemMasterID, int? AssemblyInstanceID, int? POTransferID, int? ToolPoolID,
+            Guid UserID, string Comments, InventoryTransactionDocType DocumentType, TransactionSources Source, SqlConnection Connection, int internalRequisitionId)
+        {
+            Procedure(Connection, "UpdateItemLocationAndInventoryTransaction",
+                "@ItemMasterID", ItemMasterID, "@BranchID", BranchID, "@ReservedQuantityAdjustment", ReservedQuantityAdjustment,
+                "@OnHandQuantityAdjustment", OnHandQuantityAdjustment, "@AvailableQuantityAdjustment", AvailableQuantityAdjustment,
+                "@CommittedQuantityAdjustment", CommittedQuantityAdjustment, "@WIPQuantityAdjustment", WIPQuantityAdjustment,
+                "@OrderedQuantityAdjustment", OrderedQuantityAdjustment, "@ScrapQuantityAdjustment", ScrapQuantityAdjustment, "@Comment", Comment,
+                "@WorkOrderInstanceID", WorkOrderInstanceID, "@POInventoryInstanceID", POInventoryInstanceID, "@ContainerID", ContainerID,
+                "@LinkedContainerID", LinkedContainerID, "@LineItemID", LineItemID, "@LineItemMasterID", LineItemMasterID,
+                "@AssemblyInstanceID", AssemblyInstanceID, "@POTransferID", POTransferID, "@ToolPoolID", ToolPoolID, "@UserID", UserID,
+                "@Comments", Comments, "@DocumentType", (int)DocumentType, "@Source", (int)Source, "@InternalRequisitionID", internalRequisitionId).ExecuteNonQuery();
         }
     }
 }

@@ -9,5 +9,9 @@ namespace ZALDETIA.SchedulerNET
         public string Name { get; set; } = string.Empty;
         public double Quantity { get; set; }
         public bool SubLocationIsDeleted { get; set; }
+        // 117's item label lists these.
+        public int BackflushOrder { get; set; }
+        public int BackflushPriority { get; set; }
+        public bool IsDeleted { get; set; }
     }
 }

@@ -401,7 +401,7 @@ namespace ZALDETIA.SchedulerNET.Tests
 
             public override DataSet GetPurchaseLotsByItem(int ItemMasterID) { return Lots; }
             public override void SavePurchaseLots(DataSet PurchaseLots) { Writes.Add("lots " + PurchaseLots.Tables["PurchaseLots"].GetChanges().Rows.Count); }
-            public override void UpdatePurchaseLotAverageCost(int ItemID, bool IncludeUnreceived) { Writes.Add("average cost of " + ItemID); }
+            public override object UpdatePurchaseLotAverageCost(int ItemID, bool IncludeUnreceived) { Writes.Add("average cost of " + ItemID); return 0.0; }
             public override TormeVex.Purchasing.PurchaseOrder LoadPurchaseOrder(int PurchaseOrderID, bool LoadLines) { return Order; }
             public override void SavePurchaseOrder(TormeVex.Purchasing.PurchaseOrder PurchaseOrder, bool InternalRequisition) { Writes.Add("order " + PurchaseOrder.Status); }
         }

@@ -46,5 +46,7 @@ namespace TormeVex.Quotation
         New,
         Dissected,
         Submitted,
+        // 117's internal requisition quote is saved so until its lines are in.
+        Suspended = 40,
     }
 }

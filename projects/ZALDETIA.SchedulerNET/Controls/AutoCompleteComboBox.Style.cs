@@ -5,7 +5,7 @@ namespace ZALDETIA.Controls
     /// <summary>The combo box's list restriction and style, as 229's container form sets them.</summary>
     public partial class AutoCompleteComboBox
     {
-        public enum StyleComboBox { NONE, DropDownList, Normal = 2 }
+        public enum StyleComboBox { NONE, DropDownList, Normal = 2, Standard = 3 }
 
         public StyleComboBox Style { get; set; }
 

@@ -53,7 +53,7 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
             oQuote.ClientID = new Guid(clientID);		//Client this quote belongs to
             ArrayList extraFieldsCollection = new ArrayList();
 
-            oQuote.ExtraFields = extraFieldsCollection;
+            oQuote.ExtraFields = (string[])extraFieldsCollection.ToArray(typeof(string));
             oQuote.ProjectName = "InternalRequisition";
 
             //Create RemoteDataAccess
@@ -143,7 +143,7 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
 
                     oLineMaster.AddLineItem(oLine);
 
-                    oAppObject.RemoteDataAccessSQL.AddSmartLineItemMaster(oQuote.QuotationID, oLineMaster);
+                    oAppObject.RemoteDataAccessSQL.AddSmartLineItemMaster(oQuote.QuotationID, oLineMaster, Guid.Empty, false, null, null, null);
 
                     count++;
 

@@ -330,7 +330,7 @@ namespace ZALDETIA.ItemMasterControl
 
             // Terminal sessions with a shared app folder keep the file in the configured
             // terminal-server directory. Otherwise it sits in the assembly's folder.
-            if (m_oSchedulerConfig.SharedAppFolderForTerminalServices && TerminalServer.TerminalServer.IsTerminalSession())
+            if (m_oSchedulerConfig.SharedAppFolderForTerminalServices && TormeVex.TerminalServer.TerminalServer.IsTerminalSession())
             {
                 m_sPreferenceFile = m_clsAppObject.AppConfig.TerminalServerDatabaseDirectory + @"\" + PREFERENCE_FILE_NAME;
             }
@@ -2274,7 +2274,7 @@ namespace ZALDETIA.ItemMasterControl
         {
             BranchList locationsWithoutItem = new BranchList();
 
-            foreach (Branch branch in m_alAllBranches)
+            foreach (ZALDETIA.InventoryManager.Branch branch in m_alAllBranches)
             {
                 bool hasItem = false;
                 foreach (ItemLocation itemLoc in m_oItemMaster.ItemLocations)
@@ -2926,7 +2926,7 @@ namespace ZALDETIA.ItemMasterControl
 
                 // call generic report print routine
                 ArrayList oAL = m_oDataAccess.GetReports(SchedulerActiveReportTypes.ItemMaster, m_oDataAccess.User);
-                Reporting oReports = new Reporting(m_oDataAccess, xmlFilePath, m_clsAppObject.User);
+                TransactionControl.Reporting oReports = new TransactionControl.Reporting(m_oDataAccess, xmlFilePath, m_clsAppObject.User);
 
                 using (ReportChooser oRC = new ReportChooser(oAL))
                 {

@@ -13,6 +13,13 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
     /// their IDs (SelectedItemMasterIDs) and the location (LocationID). What it is opened for
     /// (CallMenuTypes) decides whether a location must be chosen.
     /// </summary>
+    /// <summary>What the item search is opened for (written from 229's AddEditItemMaster).</summary>
+    public enum FormSearchBehavioralStates
+    {
+        Normal,
+        BomEdit
+    }
+
     public class FormSearch : Form
     {
         private readonly BaseDataAccess m_oDataAccess;
@@ -56,6 +63,24 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
         public string LocationName { get; private set; }
 
         public ScanPreferenceSearchFormType ScanPreferenceSearchType { get; set; }
+
+        /// <summary>Whether several items may be ticked (true) or one selected (false).</summary>
+        public bool AllowMultiSelect
+        {
+            get { return lvItems.CheckBoxes; }
+            set { lvItems.CheckBoxes = lvItems.MultiSelect = value; }
+        }
+
+        /// <summary>What the search is for: a BOM edit picks one part.</summary>
+        public FormSearchBehavioralStates BehavioralState
+        {
+            get { return m_eBehavioralState; }
+            set { m_eBehavioralState = value; if (value == FormSearchBehavioralStates.BomEdit) AllowMultiSelect = false; }
+        }
+        private FormSearchBehavioralStates m_eBehavioralState;
+
+        /// <summary>The first item chosen at OK (its text is the code); null when none.</summary>
+        public ListViewItem ReturnListViewItem { get; private set; }
 
         /// <summary>Whether OK needs a location (a count, a transfer, a location-bound search).</summary>
         public bool RequiresLocation
@@ -139,8 +164,10 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
         private void AcceptSelection()
         {
             SelectedItemMasterIDs = new List<int>();
-            foreach (ListViewItem item in lvItems.CheckedItems)
+            System.Collections.IList chosen = lvItems.CheckBoxes ? (System.Collections.IList)lvItems.CheckedItems : lvItems.SelectedItems;
+            foreach (ListViewItem item in chosen)
                 SelectedItemMasterIDs.Add((int)item.Tag);
+            ReturnListViewItem = chosen.Count == 0 ? null : (ListViewItem)chosen[0];
             LocationID = cboLocation.SelectedValue == null ? 0 : Convert.ToInt32(cboLocation.SelectedValue);
             LocationName = cboLocation.Text;
             if (RequiresLocation && LocationID == 0)
