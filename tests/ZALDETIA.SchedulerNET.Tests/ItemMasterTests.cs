@@ -469,6 +469,152 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
         }
 
+        private class EditorData : RecordingDataAccess
+        {
+            public bool CodeExists;
+            public bool NoServer;
+
+            public override clsLaborCosting GetLaborCosting(int ItemMasterID) { return new clsLaborCosting { MaterialCost = 2, LaborCost = 1 }; }
+            public override BranchList GetAllLocation(bool ParentBranch, LocationType Type) { return new BranchList(); }
+            public override List<string> GetCategories() { return new List<string>(); }
+            public override List<InventoryItemType> GetItemTypesToList() { return new List<InventoryItemType> { new InventoryItemType { ID = 1, Name = "Glass" } }; }
+            public override List<string> GetAvailablePlanners() { return new List<string>(); }
+            public override DataSet GetAllBrands(bool ActiveOnly) { return new DataSet(); }
+            public override DataTable GetDiscounts() { return new DataTable(); }
+            public override bool IsPartCodeExist(string Code) { return CodeExists; }
+            public override bool ItemHasAnyPurchaseLots(int ItemMasterID) { return false; }
+            public override InventoryItem GetInventoryItem(int ItemMasterID) { return null; }
+            public override void SaveLaborCosting(clsLaborCosting LaborCosting, int ItemMasterID)
+            {
+                if (NoServer) throw new InvalidOperationException("no server");
+                Writes.Add("labor costing of " + ItemMasterID + ": " + LaborCosting.LaborCost);
+            }
+            public override void SaveInventoryTransactionReason(int ItemMasterID, List<string> Reasons) { Writes.Add("reasons of " + ItemMasterID + ": " + string.Join("; ", Reasons)); }
+        }
+
+        private static EditorData Editing()
+        {
+            EditorData data = new EditorData();
+            data.Initialize("", "", "", Guid.Empty, RecordingDataAccess.Configured("").SchedulerConfiguration, new ZALDETIA.User.clsUser { UserID = Guid.NewGuid() }, "");
+            return data;
+        }
+
+        /// <summary>An item copied from item 4 (so the editor skips the units form's server read), in group 1, at the locations given.</summary>
+        private static InventoryItem Item(bool Manufactured, params ItemLocation[] Locations)
+        {
+            InventoryItem item = new InventoryItem { ItemID = 8, SourceItemMasterID = 4, Code = "GL-100", GroupID = 1, Manufactured = Manufactured, CostMethod = CostMethods.Standard };
+            item.ItemLocations.AddRange(Locations);
+            return item;
+        }
+
+        /// <summary>The editor on a form, as the item master set-up hosts it, initialized on the item.</summary>
+        private static Form Editor(EditorData Data, InventoryItem Item, out AddEditItemMaster Editor)
+        {
+            Form host = new Form();
+            Editor = new AddEditItemMaster(null, Data.SchedulerConfiguration);
+            host.Controls.Add(Editor);
+            Editor.Initialize(true, Item, new List<InventoryItemGroup> { new InventoryItemGroup { GroupID = 1, Name = "Glass" } }, Data);
+            host.Show();
+            return host;
+        }
+
+        [Fact]
+        public void SavingTheEditedItemHandsTheOriginalAndTheEditedItemWithItsCostingAndReasons()
+        {
+            EditorData data = Editing();
+            InventoryItem item = Item(false, new ItemLocation { ItemMasterID = 8, BranchID = 2, Branch = "Main", BranchDisplay = "Main", DefaultLocation = true });
+            AddEditItemMaster editor;
+            using (Editor(data, item, out editor))
+            {
+                List<InventoryItem> saved = new List<InventoryItem>();
+                editor.SaveControl += (sender, original, modified) => { saved.Add(original); saved.Add(modified); };
+                Find<TextBox>(editor, "txtProductCode").Text = "GL-200 ";
+
+                Assert.True(editor.Save(true));
+                Assert.Same(item, saved[0]);
+                Assert.Equal("GL-200", saved[1].Code);
+                Assert.Equal(new[] { "labor costing of 8: 1", "reasons of 8: " }, data.Writes);
+            }
+        }
+
+        [Fact]
+        public void ASaveTheServerFailsIsShownInTheErrorDialogAndReportedAsNotSaved()
+        {
+            EditorData data = Editing();
+            data.NoServer = true;
+            AddEditItemMaster editor;
+            using (Editor(data, Item(false, new ItemLocation { ItemMasterID = 8, BranchID = 2, Branch = "Main", BranchDisplay = "Main", DefaultLocation = true }), out editor))
+            {
+                bool saved = true;
+                editor.SaveControl += (sender, original, modified) => data.Writes.Add("handed on");
+                List<string> dialogs = MessageBoxCloser.Answer(() => saved = editor.Save(true), dialog => DialogResult.OK);
+
+                Assert.False(saved);
+                Assert.Single(dialogs);
+                Assert.Empty(data.Writes);
+            }
+        }
+
+        [Fact]
+        public void TheEditorRefusesAnItemWithoutADefaultLocationOrWithACodeAlreadyTaken()
+        {
+            EditorData data = Editing();
+            AddEditItemMaster editor;
+            using (Editor(data, Item(false, new ItemLocation { ItemMasterID = 8, BranchID = 2, Branch = "Main", BranchDisplay = "Main" }), out editor))
+            {
+                string refusal = MessageBoxCloser.Run(() => Assert.False(editor.Save(true)));
+                Assert.Equal("Please set a default location to continue.", refusal);
+            }
+            data.CodeExists = true;
+            using (Editor(data, Item(false, new ItemLocation { ItemMasterID = 8, BranchID = 2, Branch = "Main", BranchDisplay = "Main", DefaultLocation = true }), out editor))
+            {
+                TextBox code = Find<TextBox>(editor, "txtProductCode");
+                code.Text = "GL-300";
+                Assert.False(editor.Save(true));
+                Assert.Equal("Product Code is already exists.", ((ErrorProvider)typeof(AddEditItemMaster).GetField("errorProvider1", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(editor)).GetError(code));
+                Assert.Empty(data.Writes);
+            }
+        }
+
+        [Fact]
+        public void AMultilevelBomCostIsOfferedOnlyForAManufacturedItem()
+        {
+            AddEditItemMaster editor;
+            foreach (bool manufactured in new[] { false, true })
+            {
+                using (Editor(Editing(), Item(manufactured), out editor))
+                {
+                    ComboBox methods = Find<ComboBox>(editor, "cbxCostMethods");
+                    Assert.Equal(manufactured, methods.Items.Contains(CostMethods.MultilevelBOM));
+                    Assert.Equal(CostMethods.Standard, methods.SelectedItem);
+                }
+            }
+        }
+
+        [Fact]
+        public void TheLocationTabsAreInNameOrderIgnoringAStarAndAnEmptyOneIsHiddenUnlessItIsTheDefault()
+        {
+            EditorData data = Editing();
+            InventoryItem item = Item(false,
+                new ItemLocation { ItemMasterID = 8, BranchID = 1, Branch = "South", BranchDisplay = "South", QuantityOnHand = 3 },
+                new ItemLocation { ItemMasterID = 8, BranchID = 2, Branch = "North", BranchDisplay = "*North", DefaultLocation = true },
+                new ItemLocation { ItemMasterID = 8, BranchID = 3, Branch = "Main", BranchDisplay = "Main", ScrapQuantity = 2 },
+                new ItemLocation { ItemMasterID = 8, BranchID = 4, Branch = "Yard", BranchDisplay = "Yard" });
+            // Edited in place, not copied: a copy drops the quantities.
+            item.SourceItemMasterID = 0;
+            AddEditItemMaster editor;
+            using (Editor(data, item, out editor))
+            {
+                TabControl tabs = Find<TabControl>(editor, "tcItemLocations");
+                ToolStripButton hide = (ToolStripButton)typeof(AddEditItemMaster).GetField("tsbHideEmptyLocations", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(editor);
+                hide.Checked = true;
+                Assert.Equal(new[] { "Main", "*North", "South" }, tabs.TabPages.Cast<TabPage>().Select(tab => tab.Text));
+                Assert.Equal("2", Find<TextBox>(editor, "txtTotalScrap").Text);
+                hide.Checked = false;
+                Assert.Equal(4, tabs.TabPages.Count);
+            }
+        }
+
         private static void Call(Form form, string handler, EventArgs e)
         {
             form.GetType().GetMethod(handler, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(form, new object[] { null, e });

@@ -337,7 +337,7 @@ namespace ZALDETIA.ItemMasterControl
             else
             {
                 string path = typeof(AddEditItemMaster).Assembly.Location;
-                m_sPreferenceFile = (path.Substring(0, path.LastIndexOf(@"\")) + @"\" + PREFERENCE_FILE_NAME);
+                m_sPreferenceFile = Path.Combine(Path.GetDirectoryName(path), PREFERENCE_FILE_NAME);
             }
 
             // Preferences are loaded last. Changing the hide-empty toggle fires its CheckedChanged
@@ -2905,10 +2905,10 @@ namespace ZALDETIA.ItemMasterControl
                 string curPath = typeof(AddEditItemMaster).Assembly.Location;
                 // The label XML is written to a GUID-named file beside the assembly and deleted
                 // once the report chooser closes.
-                curPath = curPath.Substring(0, curPath.LastIndexOf(@"\"));
+                curPath = Path.GetDirectoryName(curPath);
 
                 // generate name for the temp xml file with GUID
-                string xmlFilePath = curPath + @"\" + Guid.NewGuid() + ".xml";
+                string xmlFilePath = Path.Combine(curPath, Guid.NewGuid() + ".xml");
 
                 // write to the file using stream
                 using (new ViewPerformanceTimer("tsbtnPrintLabel_Click", "Finished generating report XML"))
