@@ -20,7 +20,7 @@ namespace WeltaRia.Client.Tests
             wrapper.WindowAssemblies.Add(new MultilevelBomList { unit });
             using (var viewer = new MultilevelBomViewer(new MultiLevelBomViewerParameters { Wrappers = new List<MultilevelBomWrapper> { wrapper } }))
             {
-                TreeNode shown = ((TreeView)viewer.Controls[0]).Nodes[0].Nodes[1].Nodes[0];
+                TreeNode shown = ((TreeView)viewer.Controls[0].Controls[0]).Nodes[0].Nodes[1].Nodes[0];
                 Assert.StartsWith("RMA", Assert.Single(shown.Nodes.Cast<TreeNode>()).Text);
                 // Closed through its own button: under Xvfb, with no window manager, a window has no close box.
                 MessageBoxCloser.Answer(() => viewer.ShowDialog(), f =>
