@@ -1,7 +1,7 @@
 using System;
 using System.Windows.Forms;
 
-using DataAccess = ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.BaseDataAccess;
+using DataAccess = ZALDETIA.SchedulerNET.BaseDataAccess;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {

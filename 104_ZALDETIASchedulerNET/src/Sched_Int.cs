@@ -418,6 +418,9 @@ namespace ZALDETIA.SchedulerNET
         FromWIP = 1,
         FromPending = 2,
         FromBatch = 3,
+        // 012's PendingControl hands on machines run from its tool bar as SchedulerBar; the tool bar raises SchedulesEngine.
+        SchedulerBar = 4,
+        SchedulesEngine = 5,
     }
 
     /// <summary>

@@ -460,6 +460,9 @@ namespace ZALDETIA.View
         Report = 13,
         // 012's capacity screen: its sales order view.
         SalesOrder = 14,
+        // 012's schedules list controls: the pending and overall schedule lists' designer view types.
+        PENDING = 16,
+        OVERALL_SCHEDULE = 17,
     }
 
     /// <summary>

@@ -6,6 +6,9 @@ namespace TormeVex.Scheduling
         NotScheduled = 0,
         InProduction = 1,
         Complete = 2,
-        ALL = 3
+        ALL = 3,
+        // 012's schedules list controls: the pending list's and the overall schedule's list status.
+        None = 5,
+        ESTIMATE = 6,
     }
 }
