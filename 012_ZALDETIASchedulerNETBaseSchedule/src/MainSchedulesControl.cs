@@ -47,7 +47,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         private bool m_bOnChangeView;
         private TormeVex.Scheduling.AssemblyStatus m_eCurrentStatusView;
         private bool m_bShowAll;
-        private ZALDETIA.View.FilterTypeDateSchedule m_eDateFilterType;
+        private FilterTypeDateSchedule m_eDateFilterType;
         private System.DateTime m_dtStartDate;
         private System.DateTime m_dtEndDate;
         private System.Windows.Forms.TreeNode m_oSelectedNode;
@@ -145,7 +145,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             this.m_oDataAccess = oDataAccess;
             this.m_oConfig = oConfig;
             this.m_bEditMode = editMode;
-            this.m_eCurrentStatusView = TormeVex.Scheduling.AssemblyStatus.Pending;
+            this.m_eCurrentStatusView = TormeVex.Scheduling.AssemblyStatus.NotScheduled;
             this.m_eCurrentViewType = ZALDETIA.View.ViewTypes.Assembly;
             this.m_oCurrentMasterSchedule = null;
             this.IntializeControls();
@@ -187,12 +187,12 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             }
             switch (this.m_eCurrentStatusView)
             {
-                case TormeVex.Scheduling.AssemblyStatus.Pending:
+                case TormeVex.Scheduling.AssemblyStatus.NotScheduled:
                     this.pendingControl1.LastUsedSchedule = this.m_oCurrentMasterSchedule;
                     this.pendingControl1.StartSearch();
                     break;
 
-                case TormeVex.Scheduling.AssemblyStatus.WIP:
+                case TormeVex.Scheduling.AssemblyStatus.InProduction:
                     this.wipControl1.LastUsedSchedule = this.m_oCurrentMasterSchedule;
                     this.wipControl1.StartSearch();
                     break;
@@ -213,10 +213,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 switch (m_eCurrentStatusView)
                 {
-                    case TormeVex.Scheduling.AssemblyStatus.Pending:
+                    case TormeVex.Scheduling.AssemblyStatus.NotScheduled:
                         return pendingControl1.GetViewPreference(m_oCurrentMasterSchedule.ScheduleID, false);
 
-                    case TormeVex.Scheduling.AssemblyStatus.WIP:
+                    case TormeVex.Scheduling.AssemblyStatus.InProduction:
                         return wipControl1.GetViewPreference(m_oCurrentMasterSchedule.ScheduleID, false);
 
                     case CommonLibrary.Scheduling.AssemblyStatus.Complete:
@@ -278,7 +278,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             this.allControl1.ViewEditWorkOrder += new ViewEditWorkOrderEventHandler(this.OnViewEditWorkOrder);
             this.comboxBoxTypeDate.BeginUpdate();
             this.comboxBoxTypeDate.Items.Clear();
-            foreach (ZALDETIA.View.FilterTypeDateSchedule filterType in System.Enum.GetValues(typeof(ZALDETIA.View.FilterTypeDateSchedule)))
+            foreach (FilterTypeDateSchedule filterType in System.Enum.GetValues(typeof(FilterTypeDateSchedule)))
             {
                 int filterValue = (int)filterType;
                 // The hidden range is excluded here. Elsewhere the combo's SelectedIndex is cast
@@ -294,7 +294,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 this.comboxBoxTypeDate.SelectedIndex = 0;
                 // SelectedIndex is 0 at this point, so the filter starts at the enum value 0.
-                this.m_eDateFilterType = (ZALDETIA.View.FilterTypeDateSchedule)this.comboxBoxTypeDate.SelectedIndex;
+                this.m_eDateFilterType = (FilterTypeDateSchedule)this.comboxBoxTypeDate.SelectedIndex;
             }
             this.InitializeScheduleList();
             this.splitScheduleLegend.Panel2Collapsed = true;
@@ -814,7 +814,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     // the window title and the Find button follow it.
                     this.tvSchedules.SelectedNode = this.tvSchedules.Nodes[0];
                     this.m_oCurrentMasterSchedule = (MasterSchedule)this.tvSchedules.SelectedNode.Tag;
-                    this.m_eCurrentViewType = this.m_oCurrentMasterSchedule.ScheduleType;
+                    this.m_eCurrentViewType = (ZALDETIA.View.ViewTypes)this.m_oCurrentMasterSchedule.ScheduleType;
                     if (this.UpdateTitle != null)
                     {
                         this.UpdateTitle("Schedules - " + this.m_oCurrentMasterSchedule.Name);
@@ -850,7 +850,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         /// </summary>
         private void RunMachines(ScheduleControlSource source)
         {
-            if (source == ScheduleControlSource.Pending || source == ScheduleControlSource.WIP)
+            if (source == ScheduleControlSource.FromPending || source == ScheduleControlSource.FromWIP)
             {
                 ZALDETIA.View.IView iView = this.CreateViewWithSelectedItems();
                 if (iView.ViewItems.Count > 0)
@@ -873,7 +873,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         {
                             ZALDETIA.View.ViewTag viewTag = (ZALDETIA.View.ViewTag)viewItem.Tag;
                             batchID = viewTag.BatchID;
-                            if (batchID > 0 || source == ScheduleControlSource.WIP)
+                            if (batchID > 0 || source == ScheduleControlSource.FromWIP)
                             {
                                 if (dictionary.ContainsKey(batchID))
                                 {
@@ -912,7 +912,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     formSelectMachines = null;
                 }
             }
-            else if (source == ScheduleControlSource.Batch)
+            else if (source == ScheduleControlSource.FromBatch)
             {
                 // Batched items are queued for background release with the selected machines, one
                 // queue entry per selected batch name. No files are written here.
@@ -949,11 +949,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 switch (this.m_eCurrentStatusView)
                 {
-                    case TormeVex.Scheduling.AssemblyStatus.Pending:
+                    case TormeVex.Scheduling.AssemblyStatus.NotScheduled:
                         this.pendingControl1.SaveUserPreferences(alColumns);
                         return;
 
-                    case TormeVex.Scheduling.AssemblyStatus.WIP:
+                    case TormeVex.Scheduling.AssemblyStatus.InProduction:
                         this.wipControl1.SaveUserPreferences(alColumns);
                         return;
 
@@ -1119,7 +1119,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             return flag;
         }
 
-        private bool OutputMachineFiles(ZALDETIA.View.IView view, System.Collections.Generic.List<MachineSchedule> alSelectedMachines, int BatchID, string sCounter, int ScheduleID, TormeVex.Scheduling.ScheduleTypes oScheduleTypes, int sessionID)
+        private bool OutputMachineFiles(ZALDETIA.View.IView view, System.Collections.Generic.List<MachineSchedule> alSelectedMachines, int BatchID, string sCounter, int ScheduleID, ScheduleTypes oScheduleTypes, int sessionID)
         {
             bool result = true;
             System.Collections.Generic.List<int> list = new System.Collections.Generic.List<int>();
@@ -1137,7 +1137,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 // strings. When the machine has a view, the list is replaced by the IDs from a
                 // requery through that view.
                 System.Collections.Generic.List<string> list2 = list.ConvertAll<string>((int x) => x.ToString());
-                TormeVex.Scheduling.MachineSchedule machineSchedule = alSelectedMachines[j];
+                MachineSchedule machineSchedule = alSelectedMachines[j];
                 // The machine's own view is loaded and requeried with the release session. Its
                 // item order and filtering then decide which IDs reach the integration.
                 if (machineSchedule.ViewID != 0 && !this.m_oCurrentMasterSchedule.HasLinealOptimization)
@@ -1153,7 +1153,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     }
                     if (iView == null)
                     {
-                        if (oScheduleTypes == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                        if (oScheduleTypes == ScheduleTypes.Assembly)
                         {
                             iView = ZALDETIA.View.AssemblyView.GenerateDefaultView();
                         }
@@ -1186,7 +1186,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         // 2020-01-02_03-04-05-PM. Two writes within the same second overwrite each
                         // other.
                         string path = $"{scheduleName}_{machineSchedule.MachineName}_{System.DateTime.Now.ToString("yyyy-MM-dd_hh-mm-ss-tt")}.xml";
-                        using (System.IO.StreamWriter streamWriter = new System.IO.StreamWriter(System.IO.Path.Combine(ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.ReportingHelper.RemoveInvalidPathChars(this.m_oConfig.MachineIntegrationDataSourcePath), ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.ReportingHelper.RemoveInvalidFileNameChars(path))))
+                        using (System.IO.StreamWriter streamWriter = new System.IO.StreamWriter(System.IO.Path.Combine(ReportingHelper.RemoveInvalidPathChars(this.m_oConfig.MachineIntegrationDataSourcePath), ReportingHelper.RemoveInvalidFileNameChars(path))))
                         {
                             streamWriter.Write(xml);
                         }
@@ -1910,7 +1910,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         /// output run inline. When background release is on for an assembly schedule, the work is
         /// queued instead. Timings for each step are recorded against the batch.
         /// </summary>
-        private bool DoReleaseToWIPNew(ZALDETIA.View.IView view, System.Collections.Generic.List<ZALDETIA.View.IViewTag> viewTagItems, int scheduleID, TormeVex.Scheduling.ScheduleTypes oScheduleTypes)
+        private bool DoReleaseToWIPNew(ZALDETIA.View.IView view, System.Collections.Generic.List<ZALDETIA.View.IViewTag> viewTagItems, int scheduleID, ScheduleTypes oScheduleTypes)
         {
             bool result = false;
             bool _saveData = false;
@@ -1920,10 +1920,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             try
             {
                 PerformanceData performanceData = new PerformanceData(PerformanceDataType.Search);
-                PerformanceData performanceData2 = new PerformanceData(PerformanceDataType.Release);
+                PerformanceData performanceData2 = new PerformanceData(PerformanceDataType.ReleaseAll);
                 PerformanceData performanceData3 = new PerformanceData(PerformanceDataType.NextbatchNumber);
-                PerformanceData performanceData4 = new PerformanceData(PerformanceDataType.MachineIntegration);
-                PerformanceData performanceData5 = new PerformanceData(PerformanceDataType.Print);
+                PerformanceData performanceData4 = new PerformanceData(PerformanceDataType.ReleaseMachineFiles);
+                PerformanceData performanceData5 = new PerformanceData(PerformanceDataType.ReleasePaperwork);
                 performanceData.Size = viewTagItems.Count;
                 performanceData2.Size = viewTagItems.Count;
                 performanceData3.Size = viewTagItems.Count;
@@ -1944,11 +1944,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     list2 = this.m_oDataAccess.GetAllLinkToReportListGroupByScheduleLinkType(scheduleID);
                 }
                 System.Collections.Generic.List<SchedulerActiveReportTypes> list3 = new System.Collections.Generic.List<SchedulerActiveReportTypes>();
-                list3.Add(SchedulerActiveReportTypes.Paperwork);
+                list3.Add(SchedulerActiveReportTypes.ShopFloorPaperwork);
                 list3.Add(SchedulerActiveReportTypes.Labels);
-                list3.Add(SchedulerActiveReportTypes.AssemblyCutList);
+                list3.Add(SchedulerActiveReportTypes.CutList);
                 System.Collections.ArrayList scheduleReportsForMasterSchedule = this.m_oDataAccess.GetScheduleReportsForMasterSchedule(scheduleID, list3);
-                formRelease.Initialize(this.m_eCurrentViewType, this.m_oDataAccess.GetAllCompanyShifts(), ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.MyUtilities.FindDataAllReports(scheduleReportsForMasterSchedule, SchedulerActiveReportTypes.Paperwork, scheduleID), this.m_oDataAccess.GetMachinesScheduleForMasterScheduleByScheduleID(scheduleID), ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.MyUtilities.FindDataAllReports(scheduleReportsForMasterSchedule, SchedulerActiveReportTypes.Labels, scheduleID), ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.MyUtilities.FindDataAllReports(scheduleReportsForMasterSchedule, SchedulerActiveReportTypes.AssemblyCutList, scheduleID), viewBatch.Name, list2, m_oConfig);
+                formRelease.Initialize(this.m_eCurrentViewType, this.m_oDataAccess.GetAllCompanyShifts(), ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.MyUtilities.FindDataAllReports(scheduleReportsForMasterSchedule, SchedulerActiveReportTypes.ShopFloorPaperwork, scheduleID), this.m_oDataAccess.GetMachinesScheduleForMasterScheduleByScheduleID(scheduleID), ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.MyUtilities.FindDataAllReports(scheduleReportsForMasterSchedule, SchedulerActiveReportTypes.Labels, scheduleID), ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.MyUtilities.FindDataAllReports(scheduleReportsForMasterSchedule, SchedulerActiveReportTypes.CutList, scheduleID), viewBatch.Name, list2, m_oConfig);
                 performanceData.EndDate = System.DateTime.Now;
                 System.Windows.Forms.DialogResult dialogResult = formRelease.ShowDialog(this);
                 System.Collections.ArrayList selectedPaperwork = formRelease.SelectedPaperwork;
@@ -2008,7 +2008,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         // A background release writes no files here. The paperwork, cut list and
                         // label selections are merged into one list of report paths for the queue
                         // job.
-                        if (this.m_oConfig.BackgroundReleaseSchedules && oScheduleTypes == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                        if (this.m_oConfig.BackgroundReleaseSchedules && oScheduleTypes == ScheduleTypes.Assembly)
                         {
                             // add outside of transaction
                             System.Collections.ArrayList allReportPath = (System.Collections.ArrayList)selectedPaperwork.Clone();
@@ -2017,7 +2017,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                             MasterSchedule schedule = GetMasterSchedule(scheduleID);
                             // -1 is passed when the schedule is not in the cached list.
                             int binsPerCart = schedule == null ? -1 : schedule.BinsPerCart;
-                            this.m_oDataAccess.AddToScheduleReleaseQueue(list4, viewBatch, this.m_clsAppObject.User.UserID, this.m_clsAppObject.User.MachineID, shiftID, oScheduleTypes, TormeVex.Scheduling.AssemblyStatus.WIP, this.m_oCurrentMasterSchedule.ScheduleID, allReportPath, new System.Collections.ArrayList(selectedMachines), false, null, null, binsPerCart, false, null);
+                            this.m_oDataAccess.AddToScheduleReleaseQueue(list4, viewBatch, this.m_clsAppObject.User.UserID, this.m_clsAppObject.User.MachineID, shiftID, oScheduleTypes, TormeVex.Scheduling.AssemblyStatus.InProduction, this.m_oCurrentMasterSchedule.ScheduleID, allReportPath, new System.Collections.ArrayList(selectedMachines), false, null, null, binsPerCart, false, null);
                         }
                         else
                         {
@@ -2146,7 +2146,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             try
             {
                 PerformanceData performanceData = new PerformanceData(PerformanceDataType.Search);
-                PerformanceData performanceData2 = new PerformanceData(PerformanceDataType.Release);
+                PerformanceData performanceData2 = new PerformanceData(PerformanceDataType.ReleaseAll);
                 System.Collections.Generic.List<PerformanceData> list = new System.Collections.Generic.List<PerformanceData>();
                 performanceData.StartDate = System.DateTime.Now;
                 ZALDETIA.View.ViewBatch viewBatch = new ZALDETIA.View.ViewBatch();
@@ -2187,7 +2187,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         // In an inline release, all schedules are released in one call before the
                         // loop. The loop then only does binning, printing and machine output for
                         // each schedule.
-                        this.m_oDataAccess.ReleaseScheduleToWIP(masterScheduleAssemblyList, ref viewBatch2, this.m_clsAppObject.User.UserID, this.m_clsAppObject.User.MachineID, shiftID, TormeVex.Scheduling.ScheduleTypes.Assembly, 0);
+                        this.m_oDataAccess.ReleaseScheduleToWIP(masterScheduleAssemblyList, ref viewBatch2, this.m_clsAppObject.User.UserID, this.m_clsAppObject.User.MachineID, shiftID, ScheduleTypes.Assembly, 0);
                     }
                     int? batchId = null;
                     for (int i = 0; i < masterScheduleAssemblyList.Count; i++)
@@ -2230,7 +2230,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                 allReportPaths.AddRange((System.Collections.ArrayList)selectedCutList.Clone());
                                 allReportPaths.AddRange((System.Collections.ArrayList)selectedLabels.Clone());
                                 int jobId = this.m_oDataAccess.AddToScheduleReleaseQueue(assemblySequenceIDs, viewBatch2, this.m_clsAppObject.User.UserID, this.m_clsAppObject.User.MachineID,
-                                    shiftID, masterSchedule.ScheduleType, TormeVex.Scheduling.AssemblyStatus.WIP, masterSchedule.ScheduleID, allReportPaths,
+                                    shiftID, masterSchedule.ScheduleType, TormeVex.Scheduling.AssemblyStatus.InProduction, masterSchedule.ScheduleID, allReportPaths,
                                     new System.Collections.ArrayList(list4), false, null, null, masterSchedule.BinsPerCart, false, batchId);
                                 // it doesn't matter which assembly sequence we take batchID from
                                 if (i == 0 && jobId != 0)
@@ -2252,8 +2252,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                     viewBatch2.Notes = masterScheduleAssembly.BatchObj.Notes;
                                 }
                                 PerformanceData performanceData3 = new PerformanceData(PerformanceDataType.NextbatchNumber);
-                                PerformanceData performanceData4 = new PerformanceData(PerformanceDataType.MachineIntegration);
-                                PerformanceData performanceData5 = new PerformanceData(PerformanceDataType.Print);
+                                PerformanceData performanceData4 = new PerformanceData(PerformanceDataType.ReleaseMachineFiles);
+                                PerformanceData performanceData5 = new PerformanceData(PerformanceDataType.ReleasePaperwork);
                                 list.Add(performanceData3);
                                 list.Add(performanceData4);
                                 list.Add(performanceData5);
@@ -2268,7 +2268,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                 performanceData3.EndDate = System.DateTime.Now;
                                 if (releasePaperwork || releaseLabels || releaseCutList || releaseMachines)
                                 {
-                                    ZALDETIA.View.ViewTypes _viewType = masterSchedule.ScheduleType;
+                                    ZALDETIA.View.ViewTypes _viewType = (ZALDETIA.View.ViewTypes)masterSchedule.ScheduleType;
                                     ZALDETIA.View.IView iView = null;
                                     ZALDETIA.View.IView viewPreference = this.GetViewPreferenceRelatedSchedule(masterSchedule.ScheduleID);
                                     if (viewPreference != null && viewPreference.ID != 0)
@@ -2303,7 +2303,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                     if (releasePaperwork || releaseLabels || releaseCutList)
                                     {
                                         performanceData5.StartDate = System.DateTime.Now;
-                                        this.PrintReleaseReportsRelatedSchedule(iView, alSelectedPaperwork, selectedLabels, selectedCutList, viewBatch2, assemblySequenceIDs, masterSchedule.ScheduleID, WOSortList, flag, text, TormeVex.Scheduling.ScheduleTypes.Assembly, masterSchedule.Name, sessionID);
+                                        this.PrintReleaseReportsRelatedSchedule(iView, alSelectedPaperwork, selectedLabels, selectedCutList, viewBatch2, assemblySequenceIDs, masterSchedule.ScheduleID, WOSortList, flag, text, ScheduleTypes.Assembly, masterSchedule.Name, sessionID);
                                         performanceData5.EndDate = System.DateTime.Now;
                                     }
                                     if (releaseMachines)
@@ -2317,7 +2317,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                         for (int j = 0; j < iView.Fields.Count; j++)
                                         {
                                             ZALDETIA.View.ViewField viewField = iView.Fields[j];
-                                            if (viewField.FieldType == ZALDETIA.View.ViewFieldType.Custom && viewField.SchedulerFieldType == ZALDETIA.View.SchedulerFieldType.BatchOrder)
+                                            if (viewField.FieldType == ZALDETIA.View.ViewFieldType.Schedule && viewField.SchedulerFieldType == ZALDETIA.View.SchedulerFieldType.BatchOrder)
                                             {
                                                 indexBatchOrderField = j;
                                                 break;
@@ -2419,10 +2419,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 switch (this.m_eCurrentStatusView)
                 {
-                    case TormeVex.Scheduling.AssemblyStatus.Pending:
+                    case TormeVex.Scheduling.AssemblyStatus.NotScheduled:
                         return this.pendingControl1.GetViewPreference(MasterScheduleID);
 
-                    case TormeVex.Scheduling.AssemblyStatus.WIP:
+                    case TormeVex.Scheduling.AssemblyStatus.InProduction:
                         return this.wipControl1.GetViewPreference(MasterScheduleID);
 
                     case CommonLibrary.Scheduling.AssemblyStatus.Complete:
@@ -2442,10 +2442,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 switch (this.m_eCurrentStatusView)
                 {
-                    case TormeVex.Scheduling.AssemblyStatus.Pending:
+                    case TormeVex.Scheduling.AssemblyStatus.NotScheduled:
                         return this.pendingControl1.GetViewPreferenceRelatedSchedule(MasterScheduleID);
 
-                    case TormeVex.Scheduling.AssemblyStatus.WIP:
+                    case TormeVex.Scheduling.AssemblyStatus.InProduction:
                         return this.wipControl1.GetViewPreference(MasterScheduleID);
 
                     case CommonLibrary.Scheduling.AssemblyStatus.Complete:
@@ -2465,11 +2465,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 switch (this.m_eCurrentStatusView)
                 {
-                    case TormeVex.Scheduling.AssemblyStatus.Pending:
+                    case TormeVex.Scheduling.AssemblyStatus.NotScheduled:
                         this.pendingControl1.SetFocusItems();
                         break;
 
-                    case TormeVex.Scheduling.AssemblyStatus.WIP:
+                    case TormeVex.Scheduling.AssemblyStatus.InProduction:
                         this.wipControl1.SetFocusItems();
                         break;
 
@@ -2528,23 +2528,23 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             }
             catch (ViewNotReadyException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (UserNotPermittedException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (LockViolationException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (NetworkException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (GeneralException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
         }
 
@@ -2598,7 +2598,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         storedProcedureKeyReference = 2;
                     }
                     sequenceID = viewTag.SequenceID;
-                    completionDate = this.m_oDataAccess.GetDateValueFromData(sequenceID.ToString(), storedProcedureKeyReference, ZALDETIA.View.FilterTypeDateSchedule.Completion_date);
+                    completionDate = this.m_oDataAccess.GetDateValueFromData(sequenceID.ToString(), storedProcedureKeyReference, FilterTypeDateSchedule.PlanCompletionDate);
                 }
                 FormChangeCompletion formChangeCompletion = new FormChangeCompletion(base.ParentForm.Icon, completionDate, true, this.m_oConfig.SendShipDateCommunication, this.m_oDataAccess, this.m_oConfig);
                 formChangeCompletion.UpdatePlannedShipDateOnClick = true;
@@ -2620,7 +2620,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     }
                     // Only work orders whose ship date actually changes are updated. The
                     // communication queue is also told about them when that option is on.
-                    WorkOrderList workOrdersWithChangedShipDate = m_oDataAccess.GetWorkOrdersWithChangedShipDate(workOrderList, formChangeCompletion.SelectedDate, ShipDateCheckTypes.Default);
+                    WorkOrderList workOrdersWithChangedShipDate = m_oDataAccess.GetWorkOrdersWithChangedShipDate(workOrderList, formChangeCompletion.SelectedDate, ShipDateCheckTypes.WorkOrderPlanShipDate);
                     if (this.m_oConfig.SendShipDateCommunication)
                     {
                         m_oDataAccess.SendWorkOrdersToShipDateComQueue(workOrdersWithChangedShipDate, formChangeCompletion.CommunicationNotes);
@@ -2629,7 +2629,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     // production sequence errors.
                     if (workOrdersWithChangedShipDate.Count > 0 && !formChangeCompletion.HasProductionSequenceErrors)
                     {
-                        this.m_oDataAccess.UpdateDateValueFromData(items, this.m_eCurrentViewType, formChangeCompletion.SelectedDate, ZALDETIA.View.FilterTypeDateSchedule.Completion_date, formChangeCompletion.CommunicationNotes, formChangeCompletion.SelectedReasonCodeID);
+                        this.m_oDataAccess.UpdateDateValueFromData(items, this.m_eCurrentViewType, formChangeCompletion.SelectedDate, FilterTypeDateSchedule.PlanCompletionDate, formChangeCompletion.CommunicationNotes, formChangeCompletion.SelectedReasonCodeID);
                     }
                     DoSearch();
                 }
@@ -2665,7 +2665,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     list.Clear();
                     // On assembly schedules, sequence IDs are sent. On other schedules, work order
                     // IDs are sent. Tags of the other kind are skipped.
-                    if (this.m_oCurrentMasterSchedule.ScheduleType == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                    if (this.m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.Assembly)
                     {
                         foreach (ZALDETIA.View.IViewTag current in items)
                         {
@@ -2790,7 +2790,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     this.Refresh();
                     this.AbortCurrentBackgroundPagingThread();
                     this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
-                    this.m_oDataAccess.UpdateDateValueFromData(items, this.m_eCurrentViewType, formChangeCompletion.SelectedDate, ZALDETIA.View.FilterTypeDateSchedule.Load_Date);
+                    this.m_oDataAccess.UpdateDateValueFromData(items, this.m_eCurrentViewType, formChangeCompletion.SelectedDate, FilterTypeDateSchedule.LoadDate);
                     this.SetRefreshFromServer();
                     this.DoSearch();
                     this.Cursor = Cursors.Default;
@@ -2799,25 +2799,25 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 formChangeCompletion.Dispose();
                 formChangeCompletion = null;
             }
-            catch (ZALDETIA.View.ViewNotReadyException ex)
+            catch (ViewNotReadyException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (UserNotPermittedException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (LockViolationException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (NetworkException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (GeneralException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
         }
 
@@ -2877,23 +2877,23 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             }
             catch (ViewNotReadyException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (UserNotPermittedException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (LockViolationException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (NetworkException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (GeneralException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             finally
             {
@@ -2915,23 +2915,23 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 catch (ViewNotReadyException ex)
                 {
-                    ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                    ExceptionHandler.ShowException(ex);
                 }
                 catch (UserNotPermittedException ex)
                 {
-                    ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                    ExceptionHandler.ShowException(ex);
                 }
                 catch (LockViolationException ex)
                 {
-                    ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                    ExceptionHandler.ShowException(ex);
                 }
                 catch (NetworkException ex)
                 {
-                    ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                    ExceptionHandler.ShowException(ex);
                 }
                 catch (GeneralException ex)
                 {
-                    ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                    ExceptionHandler.ShowException(ex);
                 }
             }
         }
@@ -2947,23 +2947,23 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             }
             catch (ViewNotReadyException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (UserNotPermittedException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (LockViolationException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (NetworkException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (GeneralException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
         }
 
@@ -2995,11 +2995,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 {
                     switch (this.m_eCurrentStatusView)
                     {
-                        case TormeVex.Scheduling.AssemblyStatus.Pending:
+                        case TormeVex.Scheduling.AssemblyStatus.NotScheduled:
                             this.pendingControl1.SetItems(collection);
                             break;
 
-                        case TormeVex.Scheduling.AssemblyStatus.WIP:
+                        case TormeVex.Scheduling.AssemblyStatus.InProduction:
                             this.wipControl1.SetItems(collection);
                             break;
 
@@ -3036,11 +3036,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         {
                             switch (this.m_eCurrentStatusView)
                             {
-                                case TormeVex.Scheduling.AssemblyStatus.Pending:
+                                case TormeVex.Scheduling.AssemblyStatus.NotScheduled:
                                     items = this.pendingControl1.GetSelectedItems();
                                     break;
 
-                                case TormeVex.Scheduling.AssemblyStatus.WIP:
+                                case TormeVex.Scheduling.AssemblyStatus.InProduction:
                                     items = this.wipControl1.GetSelectedItems();
                                     break;
 
@@ -3073,13 +3073,13 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 // The view is built from the selection before MultiSelectRelated widens it. Only
                 // the list of tags includes the added sales order items.
                 var viewWithSelectedItems = this.CreateViewWithSelectedItems();
-                MultiSelectRelated(ref items, m_oCurrentMasterSchedule.ScheduleID, TormeVex.Scheduling.AssemblyStatus.Pending);
+                MultiSelectRelated(ref items, m_oCurrentMasterSchedule.ScheduleID, TormeVex.Scheduling.AssemblyStatus.NotScheduled);
                 bool reloadFromPending = false;
-                if (m_oCurrentMasterSchedule.ScheduleType == TormeVex.Scheduling.ScheduleTypes.WorkOrder)
+                if (m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.WorkOrder)
                 {
-                    reloadFromPending = DoReleaseToWIPNew(viewWithSelectedItems, items, this.m_oCurrentMasterSchedule.ScheduleID, TormeVex.Scheduling.ScheduleTypes.WorkOrder);
+                    reloadFromPending = DoReleaseToWIPNew(viewWithSelectedItems, items, this.m_oCurrentMasterSchedule.ScheduleID, ScheduleTypes.WorkOrder);
                 }
-                else if (m_oCurrentMasterSchedule.ScheduleType == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                else if (m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.Assembly)
                 {
                     MasterScheduleList relatedSchedulesCount = this.m_oDataAccess.GetRelatedSchedulesCount(this.m_oCurrentMasterSchedule.ScheduleID);
                     // An assembly schedule with any number of related schedules other than exactly
@@ -3090,7 +3090,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     }
                     else
                     {
-                        reloadFromPending = DoReleaseToWIPNew(viewWithSelectedItems, items, this.m_oCurrentMasterSchedule.ScheduleID, TormeVex.Scheduling.ScheduleTypes.Assembly);
+                        reloadFromPending = DoReleaseToWIPNew(viewWithSelectedItems, items, this.m_oCurrentMasterSchedule.ScheduleID, ScheduleTypes.Assembly);
                     }
                 }
                 if (reloadFromPending)
@@ -3101,23 +3101,23 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             }
             catch (ViewNotReadyException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (UserNotPermittedException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (LockViolationException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (NetworkException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (GeneralException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             finally
             {
@@ -3161,7 +3161,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
                         FormShowInventoryWarning formShowInventoryWarning = new FormShowInventoryWarning();
                         formShowInventoryWarning.DisplayPurchaseOrder += this.OnDisplayPurchaseOrder;
-                        formShowInventoryWarning.Initialize(instanceId.ToString(), this.m_oConfig, this.m_oDataAccess, MasterScheduleID, this.m_clsAppObject);
+                        formShowInventoryWarning.Initialize(instanceId, this.m_oConfig, this.m_oDataAccess, MasterScheduleID, this.m_clsAppObject);
                         formShowInventoryWarning.AppObject = this.m_clsAppObject;
                         formShowInventoryWarning.Icon = this.ParentForm.Icon;
                         // The dialog is shown only when warnings exist. With no warnings, the
@@ -3199,27 +3199,27 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             }
             catch (ViewNotReadyException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (UserNotPermittedException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (LockViolationException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (NetworkException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (GeneralException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
         }
 
-        private void ReleaseToPending(System.Collections.Generic.List<ZALDETIA.View.IViewTag> items, TormeVex.Scheduling.ScheduleTypes oScheduleTypes)
+        private void ReleaseToPending(System.Collections.Generic.List<ZALDETIA.View.IViewTag> items, ScheduleTypes oScheduleTypes)
         {
             System.Collections.Generic.List<int> list = new System.Collections.Generic.List<int>();
             for (int i = 0; i < items.Count; i++)
@@ -3233,7 +3233,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             }
         }
 
-        private bool ReleaseToComplete(System.Collections.Generic.List<int> SequenceIDs, TormeVex.Scheduling.ScheduleTypes oScheduleTypes, int ScheduleID, bool RefreshOnSuccess)
+        private bool ReleaseToComplete(System.Collections.Generic.List<int> SequenceIDs, ScheduleTypes oScheduleTypes, int ScheduleID, bool RefreshOnSuccess)
         {
             bool flag = this.m_oDataAccess.ReleaseScheduleToComplete(SequenceIDs, this.m_clsAppObject.User.UserID, this.m_clsAppObject.User.MachineID, oScheduleTypes, ScheduleID);
             if (flag && RefreshOnSuccess)
@@ -3248,7 +3248,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             try
             {
                 this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
-                TormeVex.Scheduling.ScheduleTypes scheduleTypes = TormeVex.Scheduling.ScheduleTypes.PMS;
+                ScheduleTypes scheduleTypes = ScheduleTypes.PMS;
                 if (this.m_oCurrentMasterSchedule != null)
                 {
                     scheduleTypes = this.m_oCurrentMasterSchedule.ScheduleType;
@@ -3281,7 +3281,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 viewBatch2.Name = this.m_oDataAccess.GetNextBatchNumber(this.m_oCurrentMasterSchedule.ScheduleID);
                 // An assembly release with background processing is queued. The child schedule
                 // choice is passed along as a flag.
-                if (this.m_oConfig.BackgroundReleaseSchedules && scheduleTypes == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                if (this.m_oConfig.BackgroundReleaseSchedules && scheduleTypes == ScheduleTypes.Assembly)
                 {
                     this.m_oDataAccess.AddToScheduleReleaseQueue(list, viewBatch2, this.m_clsAppObject.User.UserID, this.m_clsAppObject.User.MachineID, 0, scheduleTypes, TormeVex.Scheduling.AssemblyStatus.Complete, this.m_oCurrentMasterSchedule.ScheduleID, null, null, dialogResult == System.Windows.Forms.DialogResult.Yes, null, null, -1, false, null);
                 }
@@ -3289,8 +3289,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 {
                     if (dialogResult == System.Windows.Forms.DialogResult.Yes)
                     {
-                        ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.AssemblySequencesList assemblySequencesList = this.m_oDataAccess.GetAssemblySequenceForRelatedSchedule(TormeVex.Scheduling.AssemblyStatus.WIP, relatedSchedulesCount, items);
-                        ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.AssemblySequencesList assemblySequencesList2 = null;
+                        AssemblySequencesList assemblySequencesList = this.m_oDataAccess.GetAssemblySequenceForRelatedSchedule(TormeVex.Scheduling.AssemblyStatus.InProduction, relatedSchedulesCount, items);
+                        AssemblySequencesList assemblySequencesList2 = null;
                         System.Collections.Generic.List<int> list2 = new System.Collections.Generic.List<int>();
                         bool flag2 = false;
                         foreach (MasterSchedule current2 in relatedSchedulesCount)
@@ -3299,7 +3299,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                             list2.Clear();
                             if (assemblySequencesList2.Count > 0)
                             {
-                                foreach (ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.AssemblySequenceArray current3 in assemblySequencesList2)
+                                foreach (AssemblySequenceArray current3 in assemblySequencesList2)
                                 {
                                     list2.Add(current3.AssemblySequenceID);
                                 }
@@ -3321,7 +3321,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         this.ReleaseToComplete(list3, scheduleTypes, this.m_oCurrentMasterSchedule.ScheduleID, true);
                     }
                 }
-                if (scheduleTypes == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                if (scheduleTypes == ScheduleTypes.Assembly)
                 {
                     // This reads a Report.txt file next to the data access assembly. It is shown
                     // when it is not empty and the reorder point option is on, and it is deleted
@@ -3351,23 +3351,23 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             }
             catch (ViewNotReadyException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (UserNotPermittedException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (LockViolationException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (NetworkException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (GeneralException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
         }
 
@@ -3398,23 +3398,23 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             }
             catch (ViewNotReadyException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (UserNotPermittedException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (LockViolationException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (NetworkException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
             catch (GeneralException ex)
             {
-                ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                ExceptionHandler.ShowException(ex);
             }
         }
 
@@ -3430,7 +3430,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
         internal void OnSort()
         {
-            ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.FormSort formSort = new ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.FormSort(this.m_oView.GenerateSorterStructs(), this.m_oView.ViewSortFields);
+            FormSort formSort = new FormSort(this.m_oView.GenerateSorterStructs(), this.m_oView.ViewSortFields);
             System.Collections.ArrayList alColumns = null;
             System.Windows.Forms.DialogResult dialogResult = formSort.ShowDialog(this);
             if (dialogResult == System.Windows.Forms.DialogResult.OK)
@@ -3513,7 +3513,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     iView = this.m_oDataAccess.GetViewByID(num);
                     if (iView == null)
                     {
-                        if (this.m_oCurrentMasterSchedule != null && this.m_oCurrentMasterSchedule.ScheduleType == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                        if (this.m_oCurrentMasterSchedule != null && this.m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.Assembly)
                         {
                             iView = ZALDETIA.View.AssemblyView.GenerateDefaultView();
                         }
@@ -3528,7 +3528,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     iView = oIView;
                     if (iView.ViewType == ViewTypes.AssembliesWithCutList)
                     {
-                        Type = (int)SchedulerActiveReportTypes.AssemblyCutList;
+                        Type = (int)SchedulerActiveReportTypes.CutList;
                     }
                 }
                 result = typeof(MainSchedulesControl).Assembly.Location;
@@ -3553,9 +3553,9 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 if (this.m_oCurrentMasterSchedule != null)
                 {
-                    if (this.m_oCurrentMasterSchedule.ScheduleType == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                    if (this.m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.Assembly)
                     {
-                        if (Type == (int)SchedulerActiveReportTypes.AssemblyCutList)
+                        if (Type == (int)SchedulerActiveReportTypes.CutList)
                         {
                             if (this.m_eCurrentStatusView == CommonLibrary.Scheduling.AssemblyStatus.Batch)
                             {
@@ -3572,7 +3572,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         }
                         else
                         {
-                            this.DoRefreshViewRelatedSchedule(iView, viewFilterIDs, num2, string.Empty, TormeVex.Scheduling.ScheduleTypes.Assembly, sessionID);
+                            this.DoRefreshViewRelatedSchedule(iView, viewFilterIDs, num2, string.Empty, ScheduleTypes.Assembly, sessionID);
                         }
                     }
                     else
@@ -3583,13 +3583,13 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         }
                         else
                         {
-                            this.DoRefreshViewRelatedSchedule(iView, viewFilterIDs, num2, string.Empty, TormeVex.Scheduling.ScheduleTypes.WorkOrder, sessionID);
+                            this.DoRefreshViewRelatedSchedule(iView, viewFilterIDs, num2, string.Empty, ScheduleTypes.WorkOrder, sessionID);
                         }
                     }
                 }
                 else
                 {
-                    this.DoRefreshViewRelatedSchedule(iView, viewFilterIDs, num2, string.Empty, TormeVex.Scheduling.ScheduleTypes.PMS, sessionID);
+                    this.DoRefreshViewRelatedSchedule(iView, viewFilterIDs, num2, string.Empty, ScheduleTypes.PMS, sessionID);
                 }
 
                 // For QuoteHeader #, we want to secondary sort by our custom sort
@@ -3634,7 +3634,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 if (@string.Length > 0)
                 {
-                    var schedulerReport = report as ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.SchedulerActiveReport;
+                    var schedulerReport = report as SchedulerActiveReport;
                     if (schedulerReport != null && schedulerReport.GenerateDataSourceOnly)
                     {
                         ReportingHelper.AddDataSourceInfo(ref @string, schedulerReport, m_clsAppObject.User, m_oDataAccess);
@@ -3682,11 +3682,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 switch (this.m_eCurrentStatusView)
                 {
-                    case TormeVex.Scheduling.AssemblyStatus.Pending:
+                    case TormeVex.Scheduling.AssemblyStatus.NotScheduled:
                         result = this.pendingControl1.GetSelectedItems();
                         break;
 
-                    case TormeVex.Scheduling.AssemblyStatus.WIP:
+                    case TormeVex.Scheduling.AssemblyStatus.InProduction:
                         result = this.wipControl1.GetSelectedItems();
                         break;
 
@@ -3709,11 +3709,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 switch (this.m_eCurrentStatusView)
                 {
-                    case CommonLibrary.Scheduling.AssemblyStatus.Pending:
+                    case CommonLibrary.Scheduling.AssemblyStatus.NotScheduled:
                         result = this.pendingControl1.GetSelectedItems();
                         break;
 
-                    case CommonLibrary.Scheduling.AssemblyStatus.WIP:
+                    case CommonLibrary.Scheduling.AssemblyStatus.InProduction:
                         result = this.wipControl1.GetSelectedItems();
                         break;
 
@@ -3746,11 +3746,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 switch (this.m_eCurrentStatusView)
                 {
-                    case TormeVex.Scheduling.AssemblyStatus.Pending:
+                    case TormeVex.Scheduling.AssemblyStatus.NotScheduled:
                         list = this.pendingControl1.GetSelectedItems();
                         break;
 
-                    case TormeVex.Scheduling.AssemblyStatus.WIP:
+                    case TormeVex.Scheduling.AssemblyStatus.InProduction:
                         list = this.wipControl1.GetSelectedItems();
                         break;
 
@@ -3845,7 +3845,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
                     int sessionID = 0;
                     list.Clear();
-                    if (this.m_oCurrentMasterSchedule.ScheduleType == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                    if (this.m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.Assembly)
                     {
                         foreach (ZALDETIA.View.IViewTag current in items)
                         {
@@ -3874,7 +3874,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     if (dataTable.Rows.Count > 0)
                     {
                         string message = "";
-                        if (this.m_oCurrentMasterSchedule.ScheduleType == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                        if (this.m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.Assembly)
                         {
                             message = " Sequence Number(s): ";
                         }
@@ -3914,7 +3914,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
                 int sessionID = 0;
                 list.Clear();
-                if (this.m_oCurrentMasterSchedule.ScheduleType == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                if (this.m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.Assembly)
                 {
                     foreach (ZALDETIA.View.IViewTag current in items)
                     {
@@ -3957,7 +3957,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
                     int sessionID = 0;
                     list.Clear();
-                    if (this.m_oCurrentMasterSchedule.ScheduleType == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                    if (this.m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.Assembly)
                     {
                         foreach (ZALDETIA.View.IViewTag current in items)
                         {
@@ -4037,7 +4037,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 {
                     this.m_oCurrentMasterSchedule = masterSchedule;
                     this.m_oView = null;
-                    this.m_eCurrentViewType = this.m_oCurrentMasterSchedule.ScheduleType;
+                    this.m_eCurrentViewType = (ZALDETIA.View.ViewTypes)this.m_oCurrentMasterSchedule.ScheduleType;
                     this.SetViewType();
                     this.tvSchedules.BeginUpdate();
                     if (this.m_oSelectedNode != null)
@@ -4054,7 +4054,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 // resources would send the search to the wrong path.
                 if (tabSchedules.SelectedTab.Text == "Batched")
                 {
-                    this.ctlBatch.CurrentSchedule = (TormeVex.Scheduling.MasterSchedule)tvSchedules.SelectedNode.Tag;
+                    this.ctlBatch.CurrentSchedule = (MasterSchedule)tvSchedules.SelectedNode.Tag;
                     if (tabSchedules.SelectedIndex == 1)
                     {
                         ctlBatch.RefreshControl();
@@ -4079,14 +4079,14 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         {
             // Only the Pending and WIP tabs use cached views, and they use different module
             // caches. Other tabs leave the cache alone.
-            if (this.m_eCurrentStatusView == TormeVex.Scheduling.AssemblyStatus.Pending)
+            if (this.m_eCurrentStatusView == TormeVex.Scheduling.AssemblyStatus.NotScheduled)
             {
                 if (this.m_oDataAccess.GetCachedViewListBySourceModule(CacheViewSource.mod_Schedules).Keys.Contains(this.m_oView.ID))
                 {
                     this.m_oDataAccess.GetCachedViewListBySourceModule(CacheViewSource.mod_Schedules)[this.m_oView.ID].RefreshFromServer = true;
                 }
             }
-            else if (this.m_eCurrentStatusView == TormeVex.Scheduling.AssemblyStatus.WIP)
+            else if (this.m_eCurrentStatusView == TormeVex.Scheduling.AssemblyStatus.InProduction)
             {
                 if (this.m_oDataAccess.GetCachedViewListBySourceModule(CacheViewSource.mod_Tracking).Keys.Contains(this.m_oView.ID))
                 {
@@ -4256,7 +4256,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         // The saved preference holds the combo index as text. A value that does
                         // not parse, or is out of range, throws and is ignored by the empty catch.
                         this.comboxBoxTypeDate.SelectedIndex = System.Convert.ToInt32(this.m_TabPreference.String);
-                        this.m_eDateFilterType = (ZALDETIA.View.FilterTypeDateSchedule)this.comboxBoxTypeDate.SelectedIndex;
+                        this.m_eDateFilterType = (FilterTypeDateSchedule)this.comboxBoxTypeDate.SelectedIndex;
                     }
                     if (this.m_TabPreference.String1.Trim().Length > 0)
                     {
@@ -4394,23 +4394,23 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 catch (ViewNotReadyException ex)
                 {
-                    ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                    ExceptionHandler.ShowException(ex);
                 }
                 catch (UserNotPermittedException ex)
                 {
-                    ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                    ExceptionHandler.ShowException(ex);
                 }
                 catch (LockViolationException ex)
                 {
-                    ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                    ExceptionHandler.ShowException(ex);
                 }
                 catch (NetworkException ex)
                 {
-                    ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                    ExceptionHandler.ShowException(ex);
                 }
                 catch (GeneralException ex)
                 {
-                    ZALDETIA.ErrorHandler.ExceptionHandler.ShowException(ex);
+                    ExceptionHandler.ShowException(ex);
                 }
                 finally
                 {
@@ -4431,11 +4431,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             }
             switch (this.m_eCurrentStatusView)
             {
-                case TormeVex.Scheduling.AssemblyStatus.Pending:
+                case TormeVex.Scheduling.AssemblyStatus.NotScheduled:
                     this.pendingControl1.ViewType = this.m_eCurrentViewType;
                     break;
 
-                case TormeVex.Scheduling.AssemblyStatus.WIP:
+                case TormeVex.Scheduling.AssemblyStatus.InProduction:
                     this.wipControl1.ViewType = this.m_eCurrentViewType;
                     break;
 
@@ -4460,7 +4460,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 {
                     ZALDETIA.View.ListViewPaging listViewPaging = new ZALDETIA.View.ListViewPaging();
                     listViewPaging.IView = iView;
-                    listViewPaging.Status = (i == 0) ? ZALDETIA.View.ListViewPagingStatus.Loaded : ZALDETIA.View.ListViewPagingStatus.NotLoaded;
+                    listViewPaging.Status = (i == 0) ? ZALDETIA.View.ListViewPagingStatus.Complete : ZALDETIA.View.ListViewPagingStatus.NotStarted;
                     this.m_ListViewPagingList.Add(listViewPaging);
                 }
                 // The thread is stored in a field before it starts. The loader compares this field
@@ -4478,9 +4478,9 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 // Pages are marked Queued first, before any of them load. This lets a page's
                 // status show whether the current thread has claimed it.
-                if (this.m_ListViewPagingList[i] != null && this.m_ListViewPagingList[i].Status == ZALDETIA.View.ListViewPagingStatus.NotLoaded)
+                if (this.m_ListViewPagingList[i] != null && this.m_ListViewPagingList[i].Status == ZALDETIA.View.ListViewPagingStatus.NotStarted)
                 {
-                    this.m_ListViewPagingList[i].Status = ZALDETIA.View.ListViewPagingStatus.Queued;
+                    this.m_ListViewPagingList[i].Status = ZALDETIA.View.ListViewPagingStatus.Schedule;
                 }
             }
             for (int j = 0; j < this.m_ListViewPagingList.Count; j++)
@@ -4492,7 +4492,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 {
                     break;
                 }
-                if (this.m_ListViewPagingList[j] != null && this.m_ListViewPagingList[j].Status == ZALDETIA.View.ListViewPagingStatus.Queued)
+                if (this.m_ListViewPagingList[j] != null && this.m_ListViewPagingList[j].Status == ZALDETIA.View.ListViewPagingStatus.Schedule)
                 {
                     ZALDETIA.View.IView pageView = this.m_ListViewPagingList[j].IView;
                     try
@@ -4534,7 +4534,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     {
                         break;
                     }
-                    this.m_ListViewPagingList[j].Status = ZALDETIA.View.ListViewPagingStatus.Loaded;
+                    this.m_ListViewPagingList[j].Status = ZALDETIA.View.ListViewPagingStatus.Complete;
                     // The loader waits half a second between pages so the UI thread can handle the
                     // Invoke calls and user input while the rest of the pages load.
                     System.Threading.Thread.Sleep(500);
@@ -4626,11 +4626,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 switch (this.m_eCurrentStatusView)
                 {
-                    case TormeVex.Scheduling.AssemblyStatus.Pending:
+                    case TormeVex.Scheduling.AssemblyStatus.NotScheduled:
                         this.pendingControl1.ProgressBar(Value);
                         break;
 
-                    case TormeVex.Scheduling.AssemblyStatus.WIP:
+                    case TormeVex.Scheduling.AssemblyStatus.InProduction:
                         this.wipControl1.ProgressBar(Value);
                         break;
 
@@ -4677,11 +4677,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 switch (this.m_eCurrentStatusView)
                 {
-                    case TormeVex.Scheduling.AssemblyStatus.Pending:
+                    case TormeVex.Scheduling.AssemblyStatus.NotScheduled:
                         this.pendingControl1.RefreshListView(view, this.m_eCurrentViewType, scheduleID, viewID, isForeground, PageNumber);
                         break;
 
-                    case TormeVex.Scheduling.AssemblyStatus.WIP:
+                    case TormeVex.Scheduling.AssemblyStatus.InProduction:
                         this.wipControl1.RefreshListView(view, this.m_eCurrentViewType, scheduleID, viewID, isForeground, PageNumber);
                         break;
 
@@ -4759,15 +4759,15 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             }
         }
 
-        private void DoRefreshViewRelatedSchedule(ZALDETIA.View.IView view, System.Collections.Generic.List<int> AssemblySequenceIDList, int ScheduleID, string AssemblyInstruction, TormeVex.Scheduling.ScheduleTypes oScheduleTypes, int sessionID)
+        private void DoRefreshViewRelatedSchedule(ZALDETIA.View.IView view, System.Collections.Generic.List<int> AssemblySequenceIDList, int ScheduleID, string AssemblyInstruction, ScheduleTypes oScheduleTypes, int sessionID)
         {
             System.Collections.Generic.List<int> list = new System.Collections.Generic.List<int>();
             list.Add(ScheduleID);
-            if (oScheduleTypes == TormeVex.Scheduling.ScheduleTypes.Assembly)
+            if (oScheduleTypes == ScheduleTypes.Assembly)
             {
                 this.m_oDataAccess.GetAssemblySequenceViewItemsWithPaging(view, list, AssemblySequenceIDList, AssemblyInstruction, sessionID);
             }
-            else if (oScheduleTypes == TormeVex.Scheduling.ScheduleTypes.PMS)
+            else if (oScheduleTypes == ScheduleTypes.PMS)
             {
                 this.m_oDataAccess.GetWorkOrderForSchedulePMSWithPaging(view, list, AssemblySequenceIDList, sessionID);
             }
@@ -4784,7 +4784,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             this.m_oDataAccess.GetAssemblySequenceCutListViewItemsWithPaging(view, list, AssemblySequenceIDList, AssemblyInstruction, sessionID);
         }
 
-        private void PrintReleaseReportsRelatedSchedule(ZALDETIA.View.IView view, System.Collections.ArrayList alSelectedPaperwork, System.Collections.ArrayList alSelectedLabels, System.Collections.ArrayList alSelectedCutList, ZALDETIA.View.ViewBatch oBatch, System.Collections.Generic.List<int> AssemblySequenceIDList, int ScheduleID, System.Collections.Generic.List<ZALDETIA.SchedulerNET.WOSort.WOSort> oWOSortList, bool ApplyWOSort, string AssemblyInstruction, TormeVex.Scheduling.ScheduleTypes oScheduleTypes, string scheduleName, int sessionID)
+        private void PrintReleaseReportsRelatedSchedule(ZALDETIA.View.IView view, System.Collections.ArrayList alSelectedPaperwork, System.Collections.ArrayList alSelectedLabels, System.Collections.ArrayList alSelectedCutList, ZALDETIA.View.ViewBatch oBatch, System.Collections.Generic.List<int> AssemblySequenceIDList, int ScheduleID, System.Collections.Generic.List<ZALDETIA.SchedulerNET.WOSort.WOSort> oWOSortList, bool ApplyWOSort, string AssemblyInstruction, ScheduleTypes oScheduleTypes, string scheduleName, int sessionID)
         {
             bool flag = false;
             // Paperwork, cut lists and labels are each requeried through their own view. A report
@@ -4792,7 +4792,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             // skipped.
             for (int i = 0; i < alSelectedPaperwork.Count; i++)
             {
-                ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.SchedulerActiveReport schedulerActiveReport = (ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.SchedulerActiveReport)alSelectedPaperwork[i];
+                SchedulerActiveReport schedulerActiveReport = (SchedulerActiveReport)alSelectedPaperwork[i];
                 ZALDETIA.View.IView iView = null;
                 if (schedulerActiveReport.ViewID != 0)
                 {
@@ -4804,7 +4804,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 if (iView == null)
                 {
-                    if (oScheduleTypes == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                    if (oScheduleTypes == ScheduleTypes.Assembly)
                     {
                         iView = ZALDETIA.View.AssemblyView.GenerateDefaultView();
                     }
@@ -4825,13 +4825,13 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 if (iView.ViewItems.Count > 0)
                 {
-                    new ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.ViewReporting(this.m_oDataAccess, iView, oBatch, m_oConfig.ViewTagUseColumnName, m_oConfig, m_clsAppObject.User).PrintReport(schedulerActiveReport);
+                    new ViewReporting(this.m_oDataAccess, iView, oBatch, m_oConfig.ViewTagUseColumnName, m_oConfig, m_clsAppObject.User).PrintReport(schedulerActiveReport);
                     flag = true;
                 }
             }
             for (int i = 0; i < alSelectedCutList.Count; i++)
             {
-                ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.SchedulerActiveReport schedulerActiveReport2 = (ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.SchedulerActiveReport)alSelectedCutList[i];
+                SchedulerActiveReport schedulerActiveReport2 = (SchedulerActiveReport)alSelectedCutList[i];
                 ZALDETIA.View.IView iView2 = null;
                 if (schedulerActiveReport2.ViewID != 0)
                 {
@@ -4857,13 +4857,13 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 if (iView2.ViewItems.Count > 0)
                 {
-                    new ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.ViewReporting(this.m_oDataAccess, iView2, oBatch, m_oConfig.ViewTagUseColumnName, m_oConfig, m_clsAppObject.User).PrintReport(schedulerActiveReport2);
+                    new ViewReporting(this.m_oDataAccess, iView2, oBatch, m_oConfig.ViewTagUseColumnName, m_oConfig, m_clsAppObject.User).PrintReport(schedulerActiveReport2);
                     flag = true;
                 }
             }
             for (int i = 0; i < alSelectedLabels.Count; i++)
             {
-                ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.SchedulerActiveReport schedulerActiveReport3 = (ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.SchedulerActiveReport)alSelectedLabels[i];
+                SchedulerActiveReport schedulerActiveReport3 = (SchedulerActiveReport)alSelectedLabels[i];
                 ZALDETIA.View.IView iView3 = null;
                 if (schedulerActiveReport3.ViewID != 0)
                 {
@@ -4875,7 +4875,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 if (iView3 == null)
                 {
-                    if (oScheduleTypes == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                    if (oScheduleTypes == ScheduleTypes.Assembly)
                     {
                         iView3 = ZALDETIA.View.AssemblyView.GenerateDefaultView();
                     }
@@ -4896,7 +4896,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 if (iView3.ViewItems.Count > 0)
                 {
-                    new ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.ViewReporting(this.m_oDataAccess, iView3, oBatch, m_oConfig.ViewTagUseColumnName, m_oConfig, m_clsAppObject.User).PrintReport(schedulerActiveReport3);
+                    new ViewReporting(this.m_oDataAccess, iView3, oBatch, m_oConfig.ViewTagUseColumnName, m_oConfig, m_clsAppObject.User).PrintReport(schedulerActiveReport3);
                     flag = true;
                 }
             }
@@ -4912,13 +4912,13 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         }
 
         private void PrintReleaseReports(ZALDETIA.View.IView view, System.Collections.ArrayList alSelectedPaperwork, System.Collections.ArrayList alSelectedLabels, System.Collections.ArrayList alSelectedCutList,
-            System.Collections.Generic.List<int> AssemblySequenceIDList, ZALDETIA.View.ViewBatch oBatch, int ScheduleID, TormeVex.Scheduling.ScheduleTypes oScheduleTypes, string scheduleName,
+            System.Collections.Generic.List<int> AssemblySequenceIDList, ZALDETIA.View.ViewBatch oBatch, int ScheduleID, ScheduleTypes oScheduleTypes, string scheduleName,
             int sessionID)
         {
             bool flag = false;
             for (int i = 0; i < alSelectedPaperwork.Count; i++)
             {
-                ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.SchedulerActiveReport schedulerActiveReport = (ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.SchedulerActiveReport)alSelectedPaperwork[i];
+                SchedulerActiveReport schedulerActiveReport = (SchedulerActiveReport)alSelectedPaperwork[i];
                 ZALDETIA.View.IView iView = null;
                 if (schedulerActiveReport.ViewID != 0)
                 {
@@ -4930,7 +4930,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 if (iView == null)
                 {
-                    if (oScheduleTypes == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                    if (oScheduleTypes == ScheduleTypes.Assembly)
                     {
                         iView = ZALDETIA.View.AssemblyView.GenerateDefaultView();
                     }
@@ -4943,13 +4943,13 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 DoRefreshViewRelatedSchedule(iView, AssemblySequenceIDList, ScheduleID, string.Empty, oScheduleTypes, sessionID);
                 if (iView.ViewItems.Count > 0)
                 {
-                    new ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.ViewReporting(this.m_oDataAccess, iView, oBatch, m_oConfig.ViewTagUseColumnName, m_oConfig, m_clsAppObject.User).PrintReport(schedulerActiveReport);
+                    new ViewReporting(this.m_oDataAccess, iView, oBatch, m_oConfig.ViewTagUseColumnName, m_oConfig, m_clsAppObject.User).PrintReport(schedulerActiveReport);
                     flag = true;
                 }
             }
             for (int i = 0; i < alSelectedCutList.Count; i++)
             {
-                ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.SchedulerActiveReport schedulerActiveReport2 = (ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.SchedulerActiveReport)alSelectedCutList[i];
+                SchedulerActiveReport schedulerActiveReport2 = (SchedulerActiveReport)alSelectedCutList[i];
                 ZALDETIA.View.IView iView2 = null;
                 if (schedulerActiveReport2.ViewID != 0)
                 {
@@ -4967,13 +4967,13 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 DoRefreshViewRelatedScheduleCutList(iView2, AssemblySequenceIDList, ScheduleID, string.Empty, sessionID);
                 if (iView2.ViewItems.Count > 0)
                 {
-                    new ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.ViewReporting(this.m_oDataAccess, iView2, oBatch, m_oConfig.ViewTagUseColumnName, m_oConfig, m_clsAppObject.User).PrintReport(schedulerActiveReport2);
+                    new ViewReporting(this.m_oDataAccess, iView2, oBatch, m_oConfig.ViewTagUseColumnName, m_oConfig, m_clsAppObject.User).PrintReport(schedulerActiveReport2);
                     flag = true;
                 }
             }
             for (int i = 0; i < alSelectedLabels.Count; i++)
             {
-                ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.SchedulerActiveReport schedulerActiveReport3 = (ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.SchedulerActiveReport)alSelectedLabels[i];
+                SchedulerActiveReport schedulerActiveReport3 = (SchedulerActiveReport)alSelectedLabels[i];
                 ZALDETIA.View.IView iView3 = null;
                 if (schedulerActiveReport3.ViewID != 0)
                 {
@@ -4985,7 +4985,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
                 if (iView3 == null)
                 {
-                    if (oScheduleTypes == TormeVex.Scheduling.ScheduleTypes.Assembly)
+                    if (oScheduleTypes == ScheduleTypes.Assembly)
                     {
                         iView3 = ZALDETIA.View.AssemblyView.GenerateDefaultView();
                     }
@@ -4998,7 +4998,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 DoRefreshViewRelatedSchedule(iView3, AssemblySequenceIDList, ScheduleID, string.Empty, oScheduleTypes, sessionID);
                 if (iView3.ViewItems.Count > 0)
                 {
-                    new ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.ViewReporting(this.m_oDataAccess, iView3, oBatch, m_oConfig.ViewTagUseColumnName, m_oConfig, m_clsAppObject.User).PrintReport(schedulerActiveReport3);
+                    new ViewReporting(this.m_oDataAccess, iView3, oBatch, m_oConfig.ViewTagUseColumnName, m_oConfig, m_clsAppObject.User).PrintReport(schedulerActiveReport3);
                     flag = true;
                 }
             }
@@ -5021,7 +5021,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             if (tab.Text == "Pending")
             {
                 m_bShowAll = false;
-                m_eCurrentStatusView = TormeVex.Scheduling.AssemblyStatus.Pending;
+                m_eCurrentStatusView = TormeVex.Scheduling.AssemblyStatus.NotScheduled;
                 m_oView = pendingControl1.baseListViewControl1.View;
                 pendingControl1.SetCurrentView(m_oView.Name);
             }
@@ -5035,7 +5035,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             else if (tab.Text == "WIP")
             {
                 m_bShowAll = false;
-                m_eCurrentStatusView = TormeVex.Scheduling.AssemblyStatus.WIP;
+                m_eCurrentStatusView = TormeVex.Scheduling.AssemblyStatus.InProduction;
                 m_oView = wipControl1.baseListViewControl1.View;
                 wipControl1.SetCurrentView(m_oView.Name);
             }
@@ -5049,7 +5049,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             else if (tab.Text == "All")
             {
                 m_bShowAll = true;
-                m_eCurrentStatusView = TormeVex.Scheduling.AssemblyStatus.All;
+                m_eCurrentStatusView = TormeVex.Scheduling.AssemblyStatus.ALL;
                 m_oView = allControl1.baseListViewControl1.View;
                 allControl1.SetCurrentView(m_oView.Name);
             }
@@ -5061,12 +5061,12 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 bool hasData = true;
                 bool lastUsedSchedule = true;
-                if (m_eCurrentStatusView == TormeVex.Scheduling.AssemblyStatus.Pending)
+                if (m_eCurrentStatusView == TormeVex.Scheduling.AssemblyStatus.NotScheduled)
                 {
                     hasData = this.pendingControl1.HasData();
                     lastUsedSchedule = (m_oCurrentMasterSchedule == pendingControl1.LastUsedSchedule);
                 }
-                else if (m_eCurrentStatusView == TormeVex.Scheduling.AssemblyStatus.WIP)
+                else if (m_eCurrentStatusView == TormeVex.Scheduling.AssemblyStatus.InProduction)
                 {
                     hasData = this.wipControl1.HasData();
                     lastUsedSchedule = (m_oCurrentMasterSchedule == wipControl1.LastUsedSchedule);
@@ -5102,7 +5102,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             }
             // The index is cast straight to the enum. This depends on the combo listing the enum
             // in order, as IntializeControls fills it.
-            this.m_eDateFilterType = (ZALDETIA.View.FilterTypeDateSchedule)this.comboxBoxTypeDate.SelectedIndex;
+            this.m_eDateFilterType = (FilterTypeDateSchedule)this.comboxBoxTypeDate.SelectedIndex;
         }
 
         private void dtStartDate_ValueChanged(object sender, System.EventArgs e)
@@ -5178,14 +5178,14 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             if (selectedNode != null)
             {
                 object tag = selectedNode.Tag;
-                TormeVex.Scheduling.MasterSchedule masterSchedule = (TormeVex.Scheduling.MasterSchedule)tag;
+                MasterSchedule masterSchedule = (MasterSchedule)tag;
                 // Changing the schedule resets the view. DoSearch then picks the view that fits
                 // the new schedule type, not a view from the previous schedule.
                 if (this.m_oCurrentMasterSchedule == null || (this.m_oCurrentMasterSchedule != null && masterSchedule.ScheduleID != this.m_oCurrentMasterSchedule.ScheduleID))
                 {
                     this.m_oCurrentMasterSchedule = masterSchedule;
                     this.m_oView = null;
-                    this.m_eCurrentViewType = this.m_oCurrentMasterSchedule.ScheduleType;
+                    this.m_eCurrentViewType = (ZALDETIA.View.ViewTypes)this.m_oCurrentMasterSchedule.ScheduleType;
                     this.SetViewType();
                     this.tvSchedules.BeginUpdate();
                     selectedNode.BackColor = System.Drawing.Color.LightBlue;
@@ -5196,7 +5196,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 // The Batched tab has its own control and loads it directly, not through DoSearch.
                 if (tabSchedules.SelectedTab.Text == "Batched")
                 {
-                    this.ctlBatch.CurrentSchedule = (TormeVex.Scheduling.MasterSchedule)tvSchedules.SelectedNode.Tag;
+                    this.ctlBatch.CurrentSchedule = (MasterSchedule)tvSchedules.SelectedNode.Tag;
                     this.ctlBatch.RefreshControl();
                 }
                 else

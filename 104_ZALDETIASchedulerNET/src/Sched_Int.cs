@@ -148,6 +148,9 @@ namespace ZALDETIA.SchedulerNET
         SHIPPING = Shippping,
         // 012's capacity screen's tab preference.
         CapacityTab = 9,
+        // 012's schedules screen's tab preference and search filters (0: a number past the others makes Mono print
+        // Shippping and CreditMemo as their aliases).
+        tabTracking = 0,
     }
 
     public enum DataDefinitionRecordPattern
@@ -310,6 +313,9 @@ namespace ZALDETIA.SchedulerNET
         ReleaseBinningBackground = 8,
         ReleaseMachineFilesBackground = 9,
         ReleasePaperworkBackground = 10,
+        // 012's schedules screen times its release's search and batch number.
+        Search = 11,
+        NextbatchNumber = 12,
     }
 
     public enum PrintInfoStatus
@@ -543,6 +549,8 @@ namespace ZALDETIA.SchedulerNET
         // 082's schedule set-up: its default type, and the type its lineal optimization box stands for.
         Manufacturing,
         LinealOptimization,
+        // 012's schedules screen: a production (PMS) schedule's release.
+        PMS = 5,
     }
 
     public enum SearchClientFilterType

@@ -460,6 +460,8 @@ namespace ZALDETIA.View
         Report = 13,
         // 012's capacity screen: its sales order view.
         SalesOrder = 14,
+        // 012's schedules screen: the cut list view of the assemblies.
+        AssembliesWithCutList = 15,
     }
 
     /// <summary>

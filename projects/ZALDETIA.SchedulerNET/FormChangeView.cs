@@ -34,6 +34,11 @@ namespace ZALDETIA.SchedulerNET
         {
         }
 
+        /// <summary>012's schedules screen hands the user's views as a list.</summary>
+        public FormChangeView(System.Collections.Generic.List<IView> Views, ViewTypes ViewType) : this(new ArrayList(Views), ViewType)
+        {
+        }
+
         /// <summary>The view chosen; set, it selects the listed view of the same name.</summary>
         public IView SelectedView
         {

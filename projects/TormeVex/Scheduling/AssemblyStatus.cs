@@ -6,6 +6,8 @@ namespace TormeVex.Scheduling
         NotScheduled = 0,
         InProduction = 1,
         Complete = 2,
-        ALL = 3
+        ALL = 3,
+        // 012's schedules screen: its batched tab.
+        Batch = 4,
     }
 }
