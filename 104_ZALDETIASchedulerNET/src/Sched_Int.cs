@@ -148,6 +148,9 @@ namespace ZALDETIA.SchedulerNET
         SHIPPING = Shippping,
         // 012's capacity screen's tab preference.
         CapacityTab = 9,
+        // 012's schedules screen's tab preference and search filters (0: a number past the others makes Mono print
+        // Shippping and CreditMemo as their aliases).
+        tabTracking = 0,
     }
 
     public enum DataDefinitionRecordPattern
@@ -311,6 +314,9 @@ namespace ZALDETIA.SchedulerNET
         ReleaseBinningBackground = 8,
         ReleaseMachineFilesBackground = 9,
         ReleasePaperworkBackground = 10,
+        // 012's schedules screen times its release's search and batch number.
+        Search = 11,
+        NextbatchNumber = 12,
     }
 
     public enum PrintInfoStatus
@@ -528,6 +534,8 @@ namespace ZALDETIA.SchedulerNET
         // 082's purchase order search prints the orders' parts with the reports of this type.
         PurchasePart = 53,
         ItemMaster = 54,
+        // 012's schedules screen prints the list view's reports under this type.
+        ListView = 55,
     }
 
     /// <summary>
@@ -548,6 +556,8 @@ namespace ZALDETIA.SchedulerNET
         // 082's schedule set-up: its default type, and the type its lineal optimization box stands for.
         Manufacturing,
         LinealOptimization,
+        // 012's schedules screen: a production (PMS) schedule's release.
+        PMS = 5,
     }
 
     public enum SearchClientFilterType

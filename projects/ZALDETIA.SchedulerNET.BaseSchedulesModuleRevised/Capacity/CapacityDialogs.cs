@@ -43,12 +43,19 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         }
 
         public FormChangeCompletion(Icon Icon, DateTime SelectedDate, BaseDataAccess DataAccess, SchedulerConfiguration Config, clsApplicationObject AppObject,
-            List<int> WorkOrderIDs, bool ShowHolidays, string CommunicationNotes, bool DisableShowHoliday)
+            List<int> WorkOrderIDs, bool ShowHolidays, ZALDETIA.SchedulerNET.MasterSchedule Schedule, bool DisableShowHoliday)
             : this(Icon, SelectedDate, ShowHolidays && !DisableShowHoliday, false, DataAccess, Config)
         {
             AppOpbject = AppObject;
             WorkOrderIdList = WorkOrderIDs;
-            txtNotes.Text = CommunicationNotes ?? "";
+            // Opened with the items' work orders, the dialog writes their new completion date on OK: both screens only refresh after it.
+            btnOK.Click += (s, e) =>
+            {
+                TormeVex.Scheduling.WorkOrderList workOrders = new TormeVex.Scheduling.WorkOrderList();
+                foreach (int id in WorkOrderIdList)
+                    workOrders.Add(new TormeVex.Scheduling.WorkOrder { WorkOrderID = id });
+                DataAccess.SetCompletionDate(workOrders, SelectedDate);
+            };
         }
 
         public void SetText(string Caption, string Label)
@@ -62,6 +69,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         public List<int> WorkOrderIdList { get; set; }
         public bool UpdatePlannedShipDateOnClick { get; set; }
         public clsApplicationObject AppOpbject { get; set; }
+        /// <summary>No part shows a check of the production sequence for this dialog: none is made, so none is reported.</summary>
+        public bool HasProductionSequenceErrors { get; private set; }
+        /// <summary>The reason code for the change (0: none; no part shows the dialog's reason list).</summary>
+        public int SelectedReasonCodeID { get; set; }
     }
 
     /// <summary>The purchased parts of the selected items, read only.</summary>
