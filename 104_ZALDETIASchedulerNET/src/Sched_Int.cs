@@ -82,6 +82,7 @@ namespace ZALDETIA.SchedulerNET
         None = 0,
         Service = 1,
         Costing = 2,
+        BasedOn = 3,
     }
 
     /// <summary>
@@ -591,6 +592,7 @@ namespace ZALDETIA.SchedulerNET
         WeeklyUsage = 1,
         Forecasting = 2,
         Dashboard = 3,
+        ReorderDashboard = 4,
     }
 
     public enum ShipDateCheckTypes

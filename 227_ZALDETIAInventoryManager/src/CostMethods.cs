@@ -9,6 +9,7 @@ namespace ZALDETIA.InventoryManager
         FIFO,
         LIFO,
         Average,
-        BOM
+        BOM,
+        ItemMasterBom = 10
     }
 }

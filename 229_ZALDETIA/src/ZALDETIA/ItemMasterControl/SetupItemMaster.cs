@@ -398,7 +398,7 @@ namespace ZALDETIA.ItemMasterControl
         /// </summary>
         private void SaveSelectedControl(AddEditItemMaster oAEIM, InventoryItem original, InventoryItem modified)
         {
-            m_oDA.SaveInventoryItem(original, modified);
+            m_oDA.SaveInventoryItem(original, modified, null, null, null);
 
 
             if (oAEIM.IsDirty)
@@ -457,7 +457,7 @@ namespace ZALDETIA.ItemMasterControl
 
             // to make sure, the rUOM, sUOM and pUOM is still available in the current system
 
-            DataTable dtUnits = m_oDA.GetUnitsOfMeasureForItemMaster(original.ItemID, false);
+            DataTable dtUnits = m_oDA.GetUnitsOfMeasureForItemMaster(original.ItemID, false, null);
             // Units start blank with factor 1, so a copy whose unit rows are missing still gets a
             // consistent default.
             modified.UnitOfPurchase = string.Empty;
@@ -636,10 +636,10 @@ namespace ZALDETIA.ItemMasterControl
 
                         // If no BasedOn links are found with false, the same query runs again with
                         // true before deciding whether to warn.
-                        dtAssocItemMastersForItem = m_oDA.GetAssociatedItemMastersForItemMaster(oAEIM.OriginalItem.ItemID, AssociatedItemMasterType.BasedOn, false);
+                        dtAssocItemMastersForItem = m_oDA.GetAssociatedItemMastersForItemMaster(oAEIM.OriginalItem.ItemID, AssociatedItemMasterType.BasedOn, false, null);
 
                         if (dtAssocItemMastersForItem.Rows.Count == 0)
-                            dtAssocItemMastersForItem = m_oDA.GetAssociatedItemMastersForItemMaster(oAEIM.OriginalItem.ItemID, AssociatedItemMasterType.BasedOn, true);
+                            dtAssocItemMastersForItem = m_oDA.GetAssociatedItemMastersForItemMaster(oAEIM.OriginalItem.ItemID, AssociatedItemMasterType.BasedOn, true, null);
 
                         if (dtAssocItemMastersForItem.Rows.Count > 0)
                             strMessage = "Links for this part will be deleted. ";

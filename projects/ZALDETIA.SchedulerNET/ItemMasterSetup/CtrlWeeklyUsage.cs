@@ -1,0 +1,22 @@
+// Written from its caller (229's SetupItemMaster, the "Weekly Usage" tab); in no part.
+using System.Windows.Forms;
+using ZALDETIA.SchedulerNET;
+
+namespace ZALDETIA.ItemMasterControl
+{
+    /// <summary>
+    /// The weekly usage tab. Its caller sets only the configuration and the data access: no part
+    /// shows what it lists, so the tab is empty (README, inventory paragraph).
+    /// </summary>
+    public class CtrlWeeklyUsage : UserControl
+    {
+        private readonly SchedulerConfiguration m_oSchedulerConfig;
+
+        public CtrlWeeklyUsage(SchedulerConfiguration schedulerConfig)
+        {
+            m_oSchedulerConfig = schedulerConfig;
+        }
+
+        public BaseDataAccess DataAccess { get; set; }
+    }
+}
