@@ -12,6 +12,7 @@ namespace ZALDETIA.InventoryManager
         Container,
         SearchItemRequireLocation,
         FormInventoryCount,
-        SelectFromInventory = Container
+        SelectFromInventory = Container,
+        ItemMasterView = 8
 	}
 }

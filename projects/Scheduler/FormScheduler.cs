@@ -145,6 +145,21 @@ namespace ZALDETIA.SchedulerNET
             AddScreen("Setup", "Back Order Reasons", () => { FormAddEditBackOrderReasons form = new FormAddEditBackOrderReasons(); form.Initialize(m_oDataAccess, BackOrderReasonSelectEditControl.BackOrderReasonEditMode.Edit); return form; });
             AddScreen("Reports", "Status Report", () => new FormStatusReport(m_oDataAccess, m_oAppObject.User));
             AddScreen("Reports", "Backlog Report", () => new FormBacklogReport(m_oDataAccess, Icon, m_oAppObject));
+            AddScreen("Inventory", "Inventory", () =>
+            {
+                ZALDETIA.InventoryManager.MasterControlInventory control = new ZALDETIA.InventoryManager.MasterControlInventory();
+                control.Initialize(Icon, m_oAppObject, m_oConfig);
+                control.DataAccess = m_oDataAccess;
+                control.InitialLoad();
+                control.DisplayPurchaseOrder += info =>
+                {
+                    FormEditPurchaseOrder editor = new FormEditPurchaseOrder(Icon, m_oAppObject, m_oDataAccess);
+                    editor.Initialize(info.PurchaseOrderID, info.IsStock, info.IsInternalRequisition, info.SelectedVendor, info.SelectedLocation, info.PurchasedPartsGroups, info.InventoryItems);
+                    editor.Show(this);
+                    return editor;
+                };
+                return control;
+            });
             // As the inventory manager's menu (226) shows it: only when configured and for a user with the right.
             if (m_oConfig.TrackPointMassMaintenance && BaseDataAccess.GetUserSecurity(m_oAppObject.User, "MPTrackPointMassMaintenance"))
                 AddScreen("Inventory", "TrackPoint Mass Maintenance", () => new TrackPointMaintenance.FormMaintenanceMain(m_oConfig, Icon, m_oAppObject.User,

@@ -1,0 +1,9 @@
+// Written from its caller (226's MasterControlInventory, the committed inventory reports); in no part.
+namespace ZALDETIA.InventoryManager
+{
+    public static class Enumerations
+    {
+        /// <summary>Committed inventory whose delivery is due now or later (the report's parameter).</summary>
+        public enum CommittedDelPending : byte { Present = 0, Future = 1 }
+    }
+}
