@@ -13,6 +13,7 @@ namespace ZALDETIA.InventoryManager
         SearchItemRequireLocation,
         FormInventoryCount,
         SelectFromInventory = Container,
-        ItemMaster = 7
+        ItemMaster = 7,
+        ItemMasterView = 8
 	}
 }

@@ -14,6 +14,7 @@ namespace ZALDETIA.InventoryManager
         MultilevelBOM = 6,
         PurchaseLotAverageCost = 7,
         PurchaseLotFIFO = 8,
-        PurchaseLotLIFO = 9
+        PurchaseLotLIFO = 9,
+        ItemMasterBom = 10
     }
 }
