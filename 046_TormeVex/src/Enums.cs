@@ -607,8 +607,9 @@ namespace TormeVex
         ShippedXP,
         WinDoor = WindowAndDoor,
         Window = WindowAndDoor,
-        Genesis2ConfigPaneWindowAndDoor = WindowAndDoor,
+        // In this order, with CSharp below, Mono still prints WindowAndDoor and ServiceOrder for their values (GarvaFen compares the names).
         Services = ServiceOrder,
+        Genesis2ConfigPaneWindowAndDoor = WindowAndDoor,
         // 032's client form reads the quoting preferences from the main (window and door) configurator.
         Quoting = WindowAndDoor,
         // 117's internal requisition quote makes its lines of this type.
