@@ -815,6 +815,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     this.tvSchedules.SelectedNode = this.tvSchedules.Nodes[0];
                     this.m_oCurrentMasterSchedule = (MasterSchedule)this.tvSchedules.SelectedNode.Tag;
                     this.m_eCurrentViewType = (ZALDETIA.View.ViewTypes)this.m_oCurrentMasterSchedule.ScheduleType;
+                    this.SetViewType();
                     if (this.UpdateTitle != null)
                     {
                         this.UpdateTitle("Schedules - " + this.m_oCurrentMasterSchedule.Name);

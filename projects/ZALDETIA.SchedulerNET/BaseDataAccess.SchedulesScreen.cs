@@ -77,13 +77,34 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Fills the view's current page with the master schedule's assembly sequences of the status (all when ShowAll) whose date of the filter type lies in the range.</summary>
         public virtual void GetAssemblySequenceViewItemsWithPaging(IView View, int ScheduleID, AssemblyStatus Status, bool ShowAll, DateTime StartDate, DateTime EndDate, FilterTypeDateSchedule DateFilterType)
         {
-            FillPage(View, "GetAssemblySequenceViewItemsWithPaging", AssemblyTag, ScheduleID, Status, ShowAll, StartDate, EndDate, DateFilterType);
+            FillPage(View, "GetAssemblySequenceViewItemsWithPaging", ScheduleAssemblyTag, ScheduleID, Status, ShowAll, StartDate, EndDate, DateFilterType);
         }
 
         /// <summary>Fills the view's current page with the master schedule's work orders, as the assembly call above.</summary>
         public virtual void GetWorkOrderViewItemsWithPaging(IView View, int ScheduleID, AssemblyStatus Status, bool ShowAll, DateTime StartDate, DateTime EndDate, FilterTypeDateSchedule DateFilterType)
         {
-            FillPage(View, "GetWorkOrderViewItemsWithPaging", WorkOrderTag, ScheduleID, Status, ShowAll, StartDate, EndDate, DateFilterType);
+            FillPage(View, "GetWorkOrderViewItemsWithPaging", ScheduleWorkOrderTag, ScheduleID, Status, ShowAll, StartDate, EndDate, DateFilterType);
+        }
+
+        /// <summary>A schedule row's work order: its ID is the sequence the screen selects, changes and releases by (and the batch it is in).</summary>
+        private static IViewTag ScheduleWorkOrderTag(DataRow Row)
+        {
+            int id = RowInt(Row, "WorkOrderID");
+            return new WorkOrderViewTag { ID = id.ToString(), SequenceID = id, WorkOrderID = id, BatchID = RowInt(Row, "BatchID"),
+                WorkOrderNumber = Convert.ToString(Row["WorkOrderNumber"]), Number = Convert.ToString(Row["WorkOrderNumber"]) };
+        }
+
+        /// <summary>A schedule row's assembly sequence, with its work order (and the batch it is in).</summary>
+        private static IViewTag ScheduleAssemblyTag(DataRow Row)
+        {
+            int id = RowInt(Row, "AssemblySequenceID");
+            return new AssemblyToScheduleViewTag { ID = id.ToString(), SequenceID = id, WorkOrderID = RowInt(Row, "WorkOrderID"), BatchID = RowInt(Row, "BatchID"),
+                Number = Convert.ToString(Row["SequenceNumber"]) };
+        }
+
+        private static int RowInt(DataRow Row, string Column)
+        {
+            return Row.Table.Columns.Contains(Column) ? NullableInt(Row[Column]) ?? 0 : 0;
         }
 
         private void FillPage(IView View, string Procedure, Func<DataRow, IViewTag> Tag, int ScheduleID, AssemblyStatus Status, bool ShowAll, DateTime StartDate, DateTime EndDate, FilterTypeDateSchedule DateFilterType)
@@ -101,31 +122,31 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Fills the view with the production (PMS) schedule's work orders of the sequences stored under the session.</summary>
         public virtual void GetWorkOrderForSchedulePMSWithPaging(IView View, List<int> ScheduleIDs, List<int> AssemblySequenceIDs, int SessionID)
         {
-            FillViewItems(View, Query("GetWorkOrderForSchedulePMSWithPaging", "@ScheduleIDs", Ids(ScheduleIDs), "@AssemblySequenceIDs", Ids(AssemblySequenceIDs), "@ViewFilterID", SessionID), WorkOrderTag);
+            FillViewItems(View, Query("GetWorkOrderForSchedulePMSWithPaging", "@ScheduleIDs", Ids(ScheduleIDs), "@AssemblySequenceIDs", Ids(AssemblySequenceIDs), "@ViewFilterID", SessionID), ScheduleWorkOrderTag);
         }
 
         /// <summary>Fills the view with the work orders of the schedules' sequences stored under the session.</summary>
         public virtual void GetWorkOrderViewItemsWithPaging(IView View, List<int> ScheduleIDs, List<int> AssemblySequenceIDs, int SessionID)
         {
-            FillViewItems(View, Query("GetWorkOrderViewItemsWithPaging", "@ScheduleIDs", Ids(ScheduleIDs), "@AssemblySequenceIDs", Ids(AssemblySequenceIDs), "@ViewFilterID", SessionID), WorkOrderTag);
+            FillViewItems(View, Query("GetWorkOrderViewItemsWithPaging", "@ScheduleIDs", Ids(ScheduleIDs), "@AssemblySequenceIDs", Ids(AssemblySequenceIDs), "@ViewFilterID", SessionID), ScheduleWorkOrderTag);
         }
 
         /// <summary>Fills the view with the assembly sequences of the batches.</summary>
         public virtual void GetAssemblySequenceViewItemsFromBatch(IView View, List<int> ViewFilterIDs, string AssemblyInstruction, bool Paging)
         {
-            FillViewItems(View, Query("GetAssemblySequenceViewItemsFromBatch", "@ViewFilterIDs", Ids(ViewFilterIDs), "@AssemblyInstruction", AssemblyInstruction, "@Paging", Paging), AssemblyTag);
+            FillViewItems(View, Query("GetAssemblySequenceViewItemsFromBatch", "@ViewFilterIDs", Ids(ViewFilterIDs), "@AssemblyInstruction", AssemblyInstruction, "@Paging", Paging), ScheduleAssemblyTag);
         }
 
         /// <summary>Fills the view with the cut list lines of the batches' assembly sequences.</summary>
         public virtual void GetAssemblySequenceCutListViewItemsFromBatch(IView View, List<int> ViewFilterIDs, string AssemblyInstruction, bool Paging)
         {
-            FillViewItems(View, Query("GetAssemblySequenceCutListViewItemsFromBatch", "@ViewFilterIDs", Ids(ViewFilterIDs), "@AssemblyInstruction", AssemblyInstruction, "@Paging", Paging), AssemblyTag);
+            FillViewItems(View, Query("GetAssemblySequenceCutListViewItemsFromBatch", "@ViewFilterIDs", Ids(ViewFilterIDs), "@AssemblyInstruction", AssemblyInstruction, "@Paging", Paging), ScheduleAssemblyTag);
         }
 
         /// <summary>Fills the view with the work orders of the batches.</summary>
         public virtual void GetWorkOrderViewItemsFromBatch(IView View, List<int> ViewFilterIDs, bool Paging)
         {
-            FillViewItems(View, Query("GetWorkOrderViewItemsFromBatch", "@ViewFilterIDs", Ids(ViewFilterIDs), "@Paging", Paging), WorkOrderTag);
+            FillViewItems(View, Query("GetWorkOrderViewItemsFromBatch", "@ViewFilterIDs", Ids(ViewFilterIDs), "@Paging", Paging), ScheduleWorkOrderTag);
         }
 
         /// <summary>The view's items reordered by their work orders' sort order (items of work orders not listed keep their order, after the others).</summary>

@@ -99,7 +99,21 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             this.ViewType = ViewType;
         }
 
-        public ViewTypes ViewType { get; set; }
+        /// <summary>The list's view type (the schedule's): another type reads its own stored views.</summary>
+        public ViewTypes ViewType
+        {
+            get { return m_eViewType; }
+            set
+            {
+                if (value != m_eViewType)
+                {
+                    m_alViews = null;
+                    m_oCurrentView = null;
+                }
+                m_eViewType = value;
+            }
+        }
+        private ViewTypes m_eViewType;
 
         /// <summary>The view the list shows (null before the first RefreshListView).</summary>
         public IView View { get { return m_oView; } }

@@ -38,6 +38,7 @@ namespace ZALDETIA.View
             Category = string.Empty;
             SecurityPermission = string.Empty;
             ServerViewName = string.Empty;
+            Paging = new ZALDETIA.SchedulerNET.Paging();
         }
 
         #region Properties
