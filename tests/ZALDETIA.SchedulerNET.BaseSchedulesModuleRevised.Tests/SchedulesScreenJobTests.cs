@@ -65,8 +65,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
             {
                 Calls.Add("GetAllViews " + ViewType);
                 BaseView view = new BaseView { ID = 9, Name = "Pending", Default = true, ViewType = ViewType };
-                view.Fields.Add(new ViewField { ID = 1, Name = "Work Order", BackendName = "WorkOrderNumber" });
-                view.Fields.Add(new ViewField { ID = 2, Name = "Hours", BackendName = "Hours", ColumnType = typeof(double) });
+                view.Fields.Add(new ViewField { ID = 1, Name = "Work Order", BackendName = "WorkOrderNumber", ColumnWidth = 100 });
+                view.Fields.Add(new ViewField { ID = 2, Name = "Hours", BackendName = "Hours", ColumnType = typeof(double), ColumnWidth = 60 });
                 return new ArrayList { view };
             }
         }
@@ -131,6 +131,22 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
                 Assert.Equal("UpdateAssemblyViewItemRush @SequenceIDs 41,43 @ViewType 0 @Rush True", data.Calls[0]);
                 // The screen searches again once the items are marked.
                 Assert.StartsWith("GetWorkOrderViewItemsWithPaging @ViewID 9 @ScheduleID 3", data.Calls[1]);
+            }
+        }
+
+        [Fact]
+        public void MarkAsRushAnsweredNoWritesNothingAndDoesNotSearchAgain()
+        {
+            SchedulesData data = new SchedulesData();
+            MainSchedulesControl screen;
+            using (Screen(data, out screen))
+            {
+                PendingControl pending = Find<PendingControl>(screen, "pendingControl1");
+                pending.SetItems(new List<int> { 42 });
+                data.Calls.Clear();
+                ToolStripItem rush = Find<ListView>(pending, "lvSchedule").ContextMenuStrip.Items.Cast<ToolStripItem>().First(i => i.Text == "Mark as Rush");
+                MessageBoxCloser.Answer(() => rush.PerformClick(), box => DialogResult.No);
+                Assert.Empty(data.Calls);
             }
         }
     }
