@@ -815,7 +815,6 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     this.tvSchedules.SelectedNode = this.tvSchedules.Nodes[0];
                     this.m_oCurrentMasterSchedule = (MasterSchedule)this.tvSchedules.SelectedNode.Tag;
                     this.m_eCurrentViewType = (ZALDETIA.View.ViewTypes)this.m_oCurrentMasterSchedule.ScheduleType;
-                    this.SetViewType();
                     if (this.UpdateTitle != null)
                     {
                         this.UpdateTitle("Schedules - " + this.m_oCurrentMasterSchedule.Name);
@@ -4316,6 +4315,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     this.Refresh();
                     this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
                     this.AbortCurrentBackgroundPagingThread();
+                    this.SetViewType();
                     this.StartSearch();
                     this.wipControl1.EnableMenuDisplay();
                     this.completeControl1.EnableMenuDisplay();

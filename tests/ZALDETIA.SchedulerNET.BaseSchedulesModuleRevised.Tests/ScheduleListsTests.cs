@@ -139,7 +139,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
                 all.Initialize(null, data, Configuration(), false, ViewTypes.WorkOrder);
                 Assert.Throws<SqlException>(() => all.GetViewPreference(7, false));
                 Assert.Throws<SqlException>(() => all.GetViewPreference(7, false));
-                Assert.Null(((BaseListViewControl)all.Controls.Find("baseListViewControl1", true)[0]).View);
+                Assert.Equal(0, ((BaseListViewControl)all.Controls.Find("baseListViewControl1", true)[0]).View.ID);
             }
         }
     }

@@ -149,5 +149,19 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
                 Assert.Empty(data.Calls);
             }
         }
+
+        [Fact]
+        public void TheWIPTabListsTheSchedulesWorkOrdersInProductionThroughTheStoredWorkOrderView()
+        {
+            SchedulesData data = new SchedulesData();
+            MainSchedulesControl screen;
+            using (Screen(data, out screen))
+            {
+                data.Calls.Clear();
+                Find<TabControl>(screen, "tabSchedules").SelectedIndex = 1;
+                Assert.Contains(data.Calls, c => c.StartsWith("GetWorkOrderViewItemsWithPaging @ViewID 9 @ScheduleID 3 @Status " + (int)TormeVex.Scheduling.AssemblyStatus.InProduction + " "));
+                Assert.Equal(3, Find<ListView>(Find<WIPControl>(screen, "wipControl1"), "lvSchedule").Items.Count);
+            }
+        }
     }
 }

@@ -115,8 +115,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         }
         private ViewTypes m_eViewType;
 
-        /// <summary>The view the list shows (null before the first RefreshListView).</summary>
-        public IView View { get { return m_oView; } }
+        /// <summary>The view the list shows; before its first fill, the default view of its type (the screen reads it on a tab change).</summary>
+        public IView View { get { return m_oView ?? (ViewType == ViewTypes.Assembly ? AssemblyView.GenerateDefaultView() : WorkOrderView.GenerateDefaultView()); } }
 
         /// <summary>Whether the list shows the held items (set by its screen); PendingControl's release reads it.</summary>
         public bool StatusHold { get; set; }
