@@ -4315,6 +4315,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     this.Refresh();
                     this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
                     this.AbortCurrentBackgroundPagingThread();
+                    this.SetViewType();
                     this.StartSearch();
                     this.wipControl1.EnableMenuDisplay();
                     this.completeControl1.EnableMenuDisplay();
