@@ -866,10 +866,8 @@ namespace ZALDETIA.BaseControls
                         p2 = new Point(bounds.X + bounds.Width - 3, bounds.Y + 3);
                         e.Graphics.DrawLine(p, p1, p2);
                     }
-                    // The event's Graphics is disposed here even though it belongs to the caller.
                     // Any exception in this handler is swallowed by the empty catch, so a failed
                     // draw leaves the tab unpainted with no error.
-                    e.Graphics.Dispose();
                 }
             }
             catch (Exception)

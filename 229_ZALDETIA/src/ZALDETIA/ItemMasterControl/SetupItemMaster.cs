@@ -398,7 +398,7 @@ namespace ZALDETIA.ItemMasterControl
         /// </summary>
         private void SaveSelectedControl(AddEditItemMaster oAEIM, InventoryItem original, InventoryItem modified)
         {
-            m_oDA.SaveInventoryItem(original, modified, null, null, null);
+            m_oDA.SaveInventoryItem(original, modified);
 
 
             if (oAEIM.IsDirty)
