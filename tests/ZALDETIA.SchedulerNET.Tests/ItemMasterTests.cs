@@ -469,7 +469,7 @@ namespace ZALDETIA.SchedulerNET.Tests
             }
         }
 
-        private class EditorData : RecordingDataAccess
+        internal class EditorData : RecordingDataAccess
         {
             public bool CodeExists;
             public bool NoServer;
@@ -500,7 +500,7 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         /// <summary>An item copied from item 4 (so the editor skips the units form's server read), in group 1, at the locations given.</summary>
-        private static InventoryItem Item(bool Manufactured, params ItemLocation[] Locations)
+        internal static InventoryItem Item(bool Manufactured, params ItemLocation[] Locations)
         {
             InventoryItem item = new InventoryItem { ItemID = 8, SourceItemMasterID = 4, Code = "GL-100", GroupID = 1, Manufactured = Manufactured, CostMethod = CostMethods.Standard };
             item.ItemLocations.AddRange(Locations);
