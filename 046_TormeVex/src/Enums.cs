@@ -144,6 +144,9 @@ namespace TormeVex
         PPConfigurator_APIInvokation,
         SystemCommonLogic,
         TQCustomerWithSalesMan,
+        // 216's GP1
+        ProjectOverride,
+        NoOne,
         Unanswered = UnAnswered,
         UserInterface = User,
     }

@@ -77,6 +77,8 @@ namespace WeltaRia
         Winset,
         WinSplit,
         Local,
-        Hard
+        Hard,
+        // 216's GP1
+        NoSelect
     }
 }

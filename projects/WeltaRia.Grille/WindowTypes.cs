@@ -1513,6 +1513,8 @@ namespace WeltaRia
         SunburstExactRightTriangle,
         SunburstExactRightTriangle2,
         RectangleSunburstOnSill,
+        // 216's GP1
+        ThreeLitesSixSections,
         DORectangleProfile = Rectangular  // the rectangle's daylight opening, as 223's gothic drawing names the shape its filtering takes as Rectangle
     }
 }
