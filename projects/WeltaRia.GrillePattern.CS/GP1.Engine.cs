@@ -4,7 +4,8 @@
 // structures (the joinery and the enums it names) are GP1's own, with the names and numbers of
 // 219's and 218's; the pattern library's helpers hand on to 085's PatternLibrary; the division
 // area, the glass description and the specify values hand on to 219's RectangleBasePattern,
-// over GP1's window, grille application and glass, its joinery converted to the engine's.
+// over GP1's window, grille application and glass (the engine reads its own joinery there, as
+// for its VB patterns; GP1's light-speed offsets are handed to the division area).
 // PopulateBarThicknesses (private in 219) and GetDefaultLitePattern_Typical1 (private in 089's
 // GP1301) are written over GP1's structures as those files have them.
 // GetJoineryTypeForPattern gives the engine the pattern's joinery, as 224's GP12 does.
@@ -100,60 +101,24 @@ namespace WeltaRia.GrillePattern
             return JoineryI;
         }
 
-        /// <summary>219's rectangle engine over this pattern's window, grille application, glass and data, reading this pattern's joinery.</summary>
+        /// <summary>219's rectangle engine over this pattern's window, grille application, glass and data.</summary>
         private sealed class RectangleEngine : RectangleBasePattern
         {
-            private readonly GP1 Pattern;
-
             public RectangleEngine(GP1 pattern)
             {
-                Pattern = pattern;
                 window = pattern.window;
                 Grilleapp = pattern.Grilleapp;
                 glass = pattern.glass;
                 DataAccess = pattern.DataAccess;
             }
 
-            public override void SetJoineryTypeForPattern(AWindow SourceWindow, Glass SourceGlass, ref BasePatternLibrary.JoineryInfo JoineryI)
-            {
-                base.SetJoineryTypeForPattern(SourceWindow, SourceGlass, ref JoineryI);
-                Convert(Pattern.JoineryI, (JoineryInfoRectangle)JoineryI);
-            }
-
-            /// <summary>The engine's joinery of this pattern's joinery.</summary>
+            /// <summary>The engine's joinery of this pattern's: the light-speed offsets its division area reads.</summary>
             public JoineryInfoRectangle Joinery(GP1.JoineryInfo source)
             {
                 JoineryInfoRectangle target = (JoineryInfoRectangle)GetJoineryTypeClassForPattern();
-                Convert(source, target);
-                return target;
-            }
-
-            /// <summary>Copies GP1's joinery into the engine's, member by member; the enums share their names and numbers.</summary>
-            private static void Convert(GP1.JoineryInfo source, JoineryInfoRectangle target)
-            {
-                target.DivisionType = (BasePatternLibrary.DivisionType)(int)source.DivisionType;
-                target.WideHighReference = (BasePatternLibrary.WideHighReference)(int)source.WideHighReference;
-                target.PatternType = (RectangleBasePattern.PatternTypes)(int)source.PatternType;
-                target.CustomSpecifyValid = source.CustomSpecifyValid;
-                target.AlwaysUseCustomSpecify = source.AlwaysUseCustomSpecify;
-                target.MinDLODistance = source.MinDLODistance;
-                target.MaxDLODistance = source.MaxDLODistance;
-                target.OctagonDivision = (RectangleBasePattern.OctagonDivisionType)(int)source.OctagonDivision;
-                target.OctagonOffsetFromCorner = source.OctagonOffsetFromCorner;
-                target.InteriorGrilles.SurroundSettings.HasSurround = source.SurroundSettings.HasSurround;
-                target.InteriorGrilles.SurroundSettings.SurroundSillOffsetfromDLO = source.SurroundSettings.SurroundSillOffsetfromDLO;
-                target.InteriorGrilles.SurroundSettings.SurroundSideOffsetfromDLO = source.SurroundSettings.SurroundSideOffsetfromDLO;
-                target.InteriorGrilles.SurroundSettings.SurroundHeadOffsetfromDLO = source.SurroundSettings.SurroundHeadOffsetfromDLO;
-                target.InteriorGrilles.SurroundSettings.SurroundSillWidth = source.SurroundSettings.SurroundSillWidth;
-                target.InteriorGrilles.SurroundSettings.SurroundSideWidth = source.SurroundSettings.SurroundSideWidth;
-                target.InteriorGrilles.SurroundSettings.SurroundHeadWidth = source.SurroundSettings.SurroundHeadWidth;
                 target.LightSpeedHeightOffset = source.LightSpeedHeightOffset;
                 target.LightSpeedWidthOffset = source.LightSpeedWidthOffset;
-                target.CheckrailSetup = (RectangleBasePattern.CheckRailSetups)(int)source.CheckrailSetup;
-                target.CheckrailThickness = source.CheckrailThickness;
-                target.HasCheckrail = source.HasCheckrail;
-                target.PrairieSize_Horz = source.PrairieSize_Horz;
-                target.PrairieSize_Vert = source.PrairieSize_Vert;
+                return target;
             }
         }
 
