@@ -52,6 +52,9 @@ namespace TormeVex
     /// </summary>
     public enum AnsweredBy
     {
+        // The aliases first: Mono prints an aliased value by its place among the members (UnAnswered and UserInterface, as before GP1's).
+        Unanswered = UnAnswered,
+        UserInterface = User,
         User = 0,
         Code = 1,
         Initialization = 2,
@@ -147,8 +150,6 @@ namespace TormeVex
         // 216's GP1
         ProjectOverride,
         NoOne,
-        Unanswered = UnAnswered,
-        UserInterface = User,
     }
 
     /// <summary>
