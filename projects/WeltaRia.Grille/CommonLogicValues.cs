@@ -33,6 +33,8 @@ namespace WeltaRia
         Normal,
         Unlocked,
         Forced,
-        CriteriaGroupLocked
+        CriteriaGroupLocked,
+        // 031's GP15
+        SystemVisible
     }
 }

@@ -1513,6 +1513,23 @@ namespace WeltaRia
         SunburstExactRightTriangle,
         SunburstExactRightTriangle2,
         RectangleSunburstOnSill,
+        // 031's GP15
+        SwtHrt,
+        HalfEll,
+        HalfCircl,
+        QtrSun,
+        QtrSunketTop,
+        QtrEll,
+        QtrEllKettop,
+        RectArch,
+        FullCircl,
+        FullEll,
+        FulAngle45,
+        FulAngle60,
+        Angled45Arch,
+        Angled60Arch,
+        FulFlorette,
+        FloretteArch,
         DORectangleProfile = Rectangular  // the rectangle's daylight opening, as 223's gothic drawing names the shape its filtering takes as Rectangle
     }
 }
