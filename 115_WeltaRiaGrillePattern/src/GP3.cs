@@ -9,7 +9,7 @@ namespace WeltaRia.GrillePattern
 	/// Grille pattern that fixes default joinery values, relabels and locks the glass questions,
 	/// and decides whether a unit needs stub support bars or a single spoke.
 	/// </summary>
-	public class GP3: clsGrillePattern
+	public partial class GP3: clsGrillePattern
 	{
 		
 #region "Declarations"
@@ -475,7 +475,7 @@ namespace WeltaRia.GrillePattern
 			
 			
 			// Every glass in the unit is relabeled and locked, not only oglass.
-			foreach(Glass currentGlass2 in ((System.Collections.ArrayList) glass))
+			foreach(Glass currentGlass2 in glass)
 			{
 				currentGlass = currentGlass2;
 				currentGlass.Questions["Grille Division Type"].Answers["Typical"].DisplayName = "Standard Default Division";

@@ -77,6 +77,8 @@ namespace WeltaRia
         Winset,
         WinSplit,
         Local,
-        Hard
+        Hard,
+        // 115's GP3
+        OnEdit
     }
 }

@@ -69,6 +69,9 @@ namespace WeltaRia
         RIGHTHAND,
         NotSupported,
         OUTSIDE_FACING,
-        INSIDE_FACING
+        INSIDE_FACING,
+        // 115's GP3
+        Inside,
+        Outside
     }
 }

@@ -1513,6 +1513,16 @@ namespace WeltaRia
         SunburstExactRightTriangle,
         SunburstExactRightTriangle2,
         RectangleSunburstOnSill,
+        // 115's GP3
+        Follow_Points,
+        Follow_Points_with_Arch,
+        Clipped_Corners,
+        Clipped_corners_with_Arch,
+        ArchProfileWithRectangle,
+        ExtendedQuarterCircleProfileBox,
+        RectangleRadiusBoxed,
+        Four_Point_Variable_Radius_Head,
+        IOctagon_Tee_Shape,
         DORectangleProfile = Rectangular  // the rectangle's daylight opening, as 223's gothic drawing names the shape its filtering takes as Rectangle
     }
 }
