@@ -79,6 +79,8 @@ namespace WeltaRia
         Local,
         Hard,
         // 216's GP1
-        NoSelect
+        NoSelect,
+        // 115's GP3
+        OnEdit
     }
 }
