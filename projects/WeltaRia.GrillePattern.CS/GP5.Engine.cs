@@ -67,6 +67,7 @@ namespace WeltaRia.GrillePattern
             e.AllDOsSame = j.AllDOsSame;
             e.DoSizing = j.DoSizing;
             e.DivisionType = (Engine.DivisionType)(int)j.DivisionType;
+            // GP5's Frame start point has no engine counterpart: 218's division area takes the glass for every start but the daylight opening.
             e.DivisionStartPoint = j.DivisionStartPoint == DivisionStartPointEnum.Daylight_Opening
                 ? BasePatternLibrary.DivisionStartPointEnum.Daylight_Opening : BasePatternLibrary.DivisionStartPointEnum.Glass;
             e.OctagonDivision = (Engine.OctagonDivisionType)(int)j.OctagonDivision;
