@@ -247,7 +247,7 @@ namespace WeltaRia.GrillePattern
 		{
 			// For Stile products, bars carried over from the previous glass are dropped when the
 			// first one is a division bar. An empty list is returned in that case.
-			if (window.ProductType.ToString().Contains("Stile") && DefaultPrevGBs.Count > 0 && DefaultPrevGBs[0].GrilleBarType == Enums.GrilleBarTypes.gtDivision)
+			if (window.ProductType.ToString().Contains("Stile") && DefaultPrevGBs.Count > 0 && DefaultPrevGBs[0].GrilleBarType == GrilleBarTypes.gtDivision)
 			{
 				DefaultPrevGBs = new GrilleBarList();
 			}
@@ -585,7 +585,7 @@ namespace WeltaRia.GrillePattern
 					// With the visibility check on, a question counts as shown if it is Visible or
 					// if its common logic marks it visible. Otherwise the result is an empty
 					// string, though strStringValue still holds the backend name.
-					if (oQ.Visible || oQ.CommonLogicValue == ParadigmPlus.Enums.CommonLogicValues.eCV_Visible)
+					if (oQ.Visible || oQ.CommonLogicValue == CommonLogicValues.eCV_Visible)
 					{
 						return strStringValue;
 					}

@@ -77,6 +77,8 @@ namespace WeltaRia
         Winset,
         WinSplit,
         Local,
-        Hard
+        Hard,
+        // 182's GP2
+        eCL_AlwaysLocked
     }
 }

@@ -33,6 +33,8 @@ namespace WeltaRia
         Normal,
         Unlocked,
         Forced,
-        CriteriaGroupLocked
+        CriteriaGroupLocked,
+        // 182's GP2
+        eCV_Visible
     }
 }

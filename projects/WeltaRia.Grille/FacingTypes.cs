@@ -69,6 +69,13 @@ namespace WeltaRia
         RIGHTHAND,
         NotSupported,
         OUTSIDE_FACING,
-        INSIDE_FACING
+        INSIDE_FACING,
+        // 182's GP2
+        Facing_Left,
+        Facing_Right,
+        HasRightAndLeftFacing,
+        Opposite_Hand,
+        ftInnie,
+        ftOutie
     }
 }

@@ -115,6 +115,12 @@ namespace WeltaRia
         glassline,
         Straight,
         SashOpeningLine,
-        Precedence_Bar
+        Precedence_Bar,
+        // 182's GP2
+        AngledLine,
+        HorizontalLine,
+        Spoke,
+        VerticalLine,
+        gtDivision
     }
 }
