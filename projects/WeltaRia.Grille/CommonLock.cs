@@ -81,6 +81,8 @@ namespace WeltaRia
         // 216's GP1
         NoSelect,
         // 115's GP3
-        OnEdit
+        OnEdit,
+        // 182's GP2
+        eCL_AlwaysLocked
     }
 }

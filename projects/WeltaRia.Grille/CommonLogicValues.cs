@@ -35,6 +35,8 @@ namespace WeltaRia
         Forced,
         CriteriaGroupLocked,
         // 031's GP15
-        SystemVisible
+        SystemVisible,
+        // 182's GP2
+        eCV_Visible
     }
 }

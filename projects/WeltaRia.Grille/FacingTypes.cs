@@ -72,6 +72,13 @@ namespace WeltaRia
         INSIDE_FACING,
         // 115's GP3
         Inside,
-        Outside
+        Outside,
+        // 182's GP2
+        Facing_Left,
+        Facing_Right,
+        HasRightAndLeftFacing,
+        Opposite_Hand,
+        ftInnie,
+        ftOutie
     }
 }
