@@ -6,7 +6,6 @@
 // DrawSurroundRoutines, GrillePatternHelperFunctions, SharedLibrary.DrawingHelpers), converting
 // GP2's own JoineryInfo, baseGrilleStructure, CompSegment and CompSettings to 218's where their
 // fields match, as GP10.Engine.cs does.
-// Not yet in the csproj: GP2 still lacks the prairie engine's members (see the README's row).
 using System.Collections.Generic;
 using Base = WeltaRia.GrillePattern.BasePatternLibrary;
 using Routines = WeltaRia.GrillePattern.GetGrilleBarRoutines;
