@@ -3,6 +3,10 @@ namespace WeltaRia
     /// <summary>The shape of a unit (the product database's numbering).</summary>
     public enum WindowTypes
     {
+        // The aliases first (the product database's name Rectangle, then the daylight opening's): Mono prints an aliased value
+        // by its place among the members, and so prints Rectangle.
+        Rectangle = Rectangular,
+        DORectangleProfile = Rectangular,  // the rectangle's daylight opening, as 223's gothic drawing names the shape its filtering takes as Rectangle
         NotSet = 0,
         None,
         AeroVue,
@@ -511,7 +515,6 @@ namespace WeltaRia
         Rectangle_With_Radius_Top_Corners,
         Rectangle_with_Triangle,
         RectangleWithDoubleRoundedCorner,
-        Rectangle = Rectangular,  // the product database's name of the one value; declared here and DORectangleProfile at the end, so that Mono prints it
         RectDoubleSlider = RectangleWithDoubleRoundedCorner + 2,  // the numbers after it stay
         RectLeft_Isoceles_Triangle,
         RectLeft_Isoceles_Triangle_CutCorner,
@@ -1581,6 +1584,5 @@ namespace WeltaRia
         gtRoundTop,
         gtTriangleBottom,
         gtTriangleTop,
-        DORectangleProfile = Rectangular  // the rectangle's daylight opening, as 223's gothic drawing names the shape its filtering takes as Rectangle
     }
 }

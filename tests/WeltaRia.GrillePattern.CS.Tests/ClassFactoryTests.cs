@@ -17,7 +17,7 @@ namespace WeltaRia.GrillePattern.CS.Tests
             factory.Initialize(false, null, BuildOutput, "Company", BuildOutput, null, (int)CompiledPKDLLTypes.VBNET, null, null,
                 -1, false, false, string.Empty, false, false, PKCacheLogLevels.None, false);
 
-            foreach (string number in new[] { "1", "3", "4", "5", "10", "11", "12", "13", "15" })
+            foreach (string number in new[] { "1", "2", "3", "4", "5", "10", "11", "12", "13", "15" })
             {
                 object pattern = factory.GetObject("grillepattern", number, "", 0);
                 Assert.IsAssignableFrom<clsGrillePattern>(pattern);
