@@ -13,7 +13,6 @@ namespace WeltaRia.GrillePattern
         //-- Specific Grille State Variables
         //---------------------------------
 
-        private GP12.JoineryInfo JoineryI;
 
         //-- END Specific Grille State Variables
         //-------------------------------------
@@ -55,7 +54,7 @@ namespace WeltaRia.GrillePattern
 
             // Captured before ReorderGlass so that ReorderGlass(true) at the end restores the pane
             // order the window had; capturing it after the reorder would keep the reordered list.
-            OrigWindowGlassList = glass;
+            OrigWindowGlassList = AsGlassList(glass);
 
             if (JoineryI.ReorderGlass)
                 ReorderGlass();  //leave false so that it reorders to the new logic instead of using the original. The statement is here in the event the original logic which was set when the window is created is incorrect
@@ -94,7 +93,7 @@ namespace WeltaRia.GrillePattern
 
                 if (firstglass >= 0 & secondglass >= 0)
                 {
-                    window.glass[firstglass].GlassShape = WindowTypes.WTArch;
+                    window.glass[firstglass].GlassShape = WindowTypes.wtArch;
                 }
 
                 firstglass = 0;
@@ -213,7 +212,7 @@ namespace WeltaRia.GrillePattern
             // Captured before the reorder below so that ReorderGlass(true) at the end can put this
             // list back. Each nested QuestionChangeLogic call reassigns it from the list current
             // at that time.
-            OrigWindowGlassList = glass;
+            OrigWindowGlassList = AsGlassList(glass);
 
             if (JoineryI.ReorderGlass)
                 ReorderGlass(false); //leave false so that it reorders to the new logic instead of using the original. The statement is here in the event the original logic which was set when the window is created is incorrect
@@ -293,7 +292,7 @@ namespace WeltaRia.GrillePattern
                                         // plus one plus the first pane's radius bars: 3 high with
                                         // 1 radius bar selects answer "5". The answer BackendName
                                         // must parse as an integer here.
-                                        if (String.CompareOrdinal(changedquestion.BackendName, "Number High") == 0 & !(this.glass[0].GlassShape == WindowTypes.WTArch) & thisGlass.GlassShape == WindowTypes.WTArch)
+                                        if (String.CompareOrdinal(changedquestion.BackendName, "Number High") == 0 & !(this.glass[0].GlassShape == WindowTypes.wtArch) & thisGlass.GlassShape == WindowTypes.wtArch)
                                         {
                                             ai2 = null;
                                             if (JoineryI.HorizontalDivisionReference == GP12.HorizontalDivisionReference.NumberHighByRectangle && JoineryI.WideHighReference == GP12.WideHighReference.Daylight_Opening)
@@ -418,7 +417,7 @@ namespace WeltaRia.GrillePattern
                 if (this.glass.Count > 0)
                     JoineryI = GetJoineryTypeForPattern(glass[0]);  //GetJoineryTypeForPattern may need one of the window.glass Objects not every window has a window.glass object
 
-                OrigWindowGlassList = glass;
+                OrigWindowGlassList = AsGlassList(glass);
 
                 if (JoineryI.ReorderGlass)
                     ReorderGlass();  
@@ -730,7 +729,7 @@ namespace WeltaRia.GrillePattern
         public void ReorderGlass(bool ResetToOriginal = false)
         {
             GlassList newglass = new GlassList();
-            newglass = ReorderGlass(this.glass, ResetToOriginal);
+            newglass = ReorderGlass(AsGlassList(this.glass), ResetToOriginal);
             // A null result leaves both lists as they were; otherwise the window and this pattern
             // hold the same reordered list.
             if (!Information.IsNothing(newglass))
@@ -752,7 +751,7 @@ namespace WeltaRia.GrillePattern
             else
             {
                 GlassList newglass = FullGlassList;
-                newGlassList = (GlassList)CustomReorderGlass(window, newglass);
+                newGlassList = (GlassList)CustomReorderGlass((Window)window, newglass);
                 if (Information.IsNothing(newGlassList))
                 {
                     int count = FullGlassList.Count;

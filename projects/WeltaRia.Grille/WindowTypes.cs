@@ -1513,6 +1513,9 @@ namespace WeltaRia
         SunburstExactRightTriangle,
         SunburstExactRightTriangle2,
         RectangleSunburstOnSill,
+        // 235's GP12
+        WTNone,
+        WTTrapezoidCircle,
         DORectangleProfile = Rectangular  // the rectangle's daylight opening, as 223's gothic drawing names the shape its filtering takes as Rectangle
     }
 }

@@ -162,6 +162,9 @@ namespace WeltaRia
         BlankableDiscrete,
         Numeric_Answers_With_Text_Input,
         Informational,
+        // 235's GP12
+        Option,
+        MutuallyExclusiveOption,
         numeric = Numeric,
         text = TEXT,
         textbox = TextBox,
