@@ -1,7 +1,7 @@
 // Written from its callers; in no part. The renaissance engine members that 235's GP12.cs (GP12's
 // Initialize, QuestionChangeLogic and ApplyLayout) calls and that no piece of GP12 holds. They hand
 // on to 196's RenaissanceBasePattern and 218's BasePatternLibrary, the built VB renaissance engine,
-// over this pattern's window, grille application, glass and questions, the engine's joinery
+// over this pattern's window, grille application, glass, questions and library, the engine's joinery
 // converted from GP12's own JoineryInfo (its enums carry the engine's numbers); the surround and
 // its overall box hand on to 218's DrawSurroundRoutines. DefaultNumSpokes is private in 196 and is
 // written here over GP12's JoineryInfo. GP12's lines keep the model's pane list as a GlassList.
@@ -28,6 +28,7 @@ namespace WeltaRia.GrillePattern
                 Grilleapp = pattern.Grilleapp;
                 glass = pattern.glass;
                 DataAccess = pattern.DataAccess;
+                LibraryObject = pattern.LibraryObject;
                 Questions = pattern.Questions;
                 GrilleBars = pattern.GrilleBars;
             }
@@ -129,6 +130,7 @@ namespace WeltaRia.GrillePattern
                 engine.Grilleapp = Grilleapp;
                 engine.glass = glass;
                 engine.DataAccess = DataAccess;
+                engine.LibraryObject = LibraryObject;
                 engine.Questions = Questions;
                 engine.GrilleBars = GrilleBars;
                 return engine;
