@@ -194,7 +194,8 @@ namespace WeltaRia.GrillePattern
         /// <summary>
         /// Defaults the number of spokes answer from the number wide (196's): two fewer a radius bar
         /// past the first, three on a ladder or border where the joinery says so; an unanswered
-        /// question stays unanswered.
+        /// question stays unanswered. (196's also counts one more wide on a division-line
+        /// reference, which GP12's WideHighReference does not hold.)
         /// </summary>
         private void DefaultNumSpokes(Glass oGlass, int NumberWide)
         {
