@@ -1584,5 +1584,8 @@ namespace WeltaRia
         gtRoundTop,
         gtTriangleBottom,
         gtTriangleTop,
+        // 235's GP12
+        WTNone,
+        WTTrapezoidCircle,
     }
 }
