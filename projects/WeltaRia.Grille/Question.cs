@@ -20,15 +20,23 @@ namespace WeltaRia
         public AnswerList Answers { get; set; } = new AnswerList();
         private Answer _currentAnswer;
 
-        /// <summary>The selected answer; selecting a named one also sets the question's text value to its backend name.</summary>
+        /// <summary>
+        /// The selected answer; selecting a named one also sets the question's text value to its backend name and, when that
+        /// names a number, its value (GP12 defaults and copies its spoke and lite counts so, then reads their values).
+        /// </summary>
         public Answer CurrentAnswer
         {
             get { return _currentAnswer; }
             set
             {
                 _currentAnswer = value;
+                float number;
                 if (value != null && value.BackendName != null)
+                {
                     CurrentStringValue = value.BackendName;
+                    if (float.TryParse(value.BackendName, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out number))
+                        CurrentFloatValue = number;
+                }
             }
         }
 

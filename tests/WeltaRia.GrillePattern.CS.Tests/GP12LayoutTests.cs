@@ -105,7 +105,8 @@ namespace WeltaRia.GrillePattern.CS.Tests
             // The fixed defaults; an option question is put on its first visible answer.
             foreach (Glass pane in new[] { lower, upper })
             {
-                Assert.Equal("1", pane.Questions["Number of Radius Bars"].CurrentAnswerBackendName);
+                // The engine's radius bar filter leaves no count on a pane without a daylight opening.
+                Assert.Null(pane.Questions["Number of Radius Bars"].CurrentAnswerBackendName);
                 Assert.Equal("5", pane.Questions["Number of Spokes"].CurrentAnswerBackendName);
                 Assert.Equal("6", pane.Questions["Number Wide"].CurrentAnswerBackendName);
                 Assert.Equal("3", pane.Questions["Number High"].CurrentAnswerBackendName);
@@ -131,6 +132,7 @@ namespace WeltaRia.GrillePattern.CS.Tests
             // Spokes: the number wide less one, less two a radius bar past the first.
             Assert.Equal("1", first.Questions["Number of Spokes"].CurrentAnswerBackendName);
             Assert.Equal("4", second.Questions["Number Wide"].CurrentAnswerBackendName);
+            Assert.Equal("3", second.Questions["Number of Spokes"].CurrentAnswerBackendName);
 
             // A locked pane keeps its own number wide; a change on a later pane is not passed on.
             second.Questions["Number Wide"].Locked = true;

@@ -162,23 +162,25 @@ namespace WeltaRia
         BlankableDiscrete,
         Numeric_Answers_With_Text_Input,
         Informational,
-        // 235's GP12
-        Option,
-        MutuallyExclusiveOption,
-        numeric = Numeric,
+        // The aliases in this order and 235's GP12 members declared last: Mono prints an aliased value by the members' order
+        // and count, and so prints each name it printed before they were added.
+        Text = TEXT,
         text = TEXT,
-        textbox = TextBox,
-        checkbox = CheckBox,
-        dropdown = DropDown,
+        numeric = Numeric,
         multiple_choice = MultipleChoice,
         single_choice = SingleChoice,
-        Text = TEXT,
         YN = Yes_No,
+        dropdown = DropDown,
+        textbox = TextBox,
+        checkbox = CheckBox,
         // The stored types 0-3 under the names the editor (273) reads and writes them by, which the configurator's mull
         // questions (019) and the PK libraries' free text checks (261, 265) compare; the other names keep their numbers.
         MultiChoiceNumeric = PickList,
         FreeNumeric = MultiPickList,
         FreeText = Numeric,
         MultiChoiceText = TextBox,
+        // 235's GP12
+        Option = Informational + 1,
+        MutuallyExclusiveOption = Informational + 2,
     }
 }
