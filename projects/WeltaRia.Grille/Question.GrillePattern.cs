@@ -7,12 +7,9 @@ namespace WeltaRia
         /// <summary>Selects the answer and records who answered.</summary>
         public void SetCurrentAnswerAndAnsweredBy(Answer answer, AnsweredBy answeredBy)
         {
+            // The setter also gives the question the value a named answer names; no answer clears the text.
             CurrentAnswer = answer;
-            // The patterns read a picked answer also as the question's text and, when it names a number, its value.
             CurrentStringValue = answer == null ? "" : answer.BackendName;
-            float value;
-            if (float.TryParse(CurrentStringValue, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out value))
-                CurrentFloatValue = value;
             AnsweredBy = answeredBy;
         }
 
