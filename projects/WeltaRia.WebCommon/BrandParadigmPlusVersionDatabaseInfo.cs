@@ -55,36 +55,99 @@ namespace WeltaRia.WebCommon
             held.AddRow(row);
         }
 
-        // The AllTablesLocal lookups read the brand version's ParadigmPlus tables, whose layout the
-        // tree does not hold; they are not written yet.
+        // The AllTablesLocal lookups read the brand version's ParadigmPlus tables, as the version's
+        // other readers do, and give for one entry what the web service's answer fills in for it:
+        // the question group's, question's and answer's BackendNames, or the display name. Without a
+        // connection (IsValid is false) the names stay empty.
         public void LoadQnA(BrandedParadigmPlusDatabaseInfoType type, Guid questionID, Guid answerID, ref string questionGroupBackendName, ref string questionBackendName, ref string answerBackendName)
         {
-            throw LocalTablesMissing();
+            string questions, answers, groups = null, questionIDColumn = "QuestionID";
+            switch (type)
+            {
+                case BrandedParadigmPlusDatabaseInfoType.GrilleAppQnA:
+                    questions = "GrilleAppQuestion";
+                    answers = "GrilleAppAnswer";
+                    break;
+                case BrandedParadigmPlusDatabaseInfoType.WindowQnA:
+                    questions = "Questions";
+                    answers = "Answers";
+                    groups = "QuestionGroups";
+                    break;
+                case BrandedParadigmPlusDatabaseInfoType.WrappingQnA:
+                    questions = "WrappingQuestions";
+                    answers = "WrappingAnswers";
+                    groups = "WrappingQuestionGroups";
+                    break;
+                case BrandedParadigmPlusDatabaseInfoType.WindowDimensionBackendNames:
+                    questions = "WindowDimensions";
+                    answers = "WindowDimensionAnswers";
+                    questionIDColumn = "DimensionID";
+                    break;
+                case BrandedParadigmPlusDatabaseInfoType.WindowSetDimensionBackendNames:
+                    questions = "Dimensions";
+                    answers = "DimensionAnswers";
+                    questionIDColumn = "DimensionID";
+                    break;
+                default:
+                    throw (new Exception("Invalid type: " + type.ToString()));
+            }
+            if (m_oConnection == null)
+                return;
+
+            // Only the window and wrapping questions have groups; an empty AnswerID finds no answer.
+            string sql = "SELECT " + (groups == null ? "''" : "QG.BackendName") + " AS QuestionGroupBackendName, Q.BackendName AS QuestionBackendName, A.BackendName AS AnswerBackendName " +
+                         "FROM " + questions + " Q " +
+                         (groups == null ? "" : "LEFT JOIN " + groups + " QG ON Q.GroupID = QG.GroupID ") +
+                         "LEFT JOIN " + answers + " A ON A.AnswerID = @AnswerID " +
+                         "WHERE Q." + questionIDColumn + " = @QuestionID";
+            using (SqlCommand command = new SqlCommand(sql, m_oConnection))
+            {
+                command.Parameters.AddWithValue("@QuestionID", questionID);
+                command.Parameters.AddWithValue("@AnswerID", answerID);
+                using (SqlDataReader reader = command.ExecuteReader())
+                {
+                    if (reader.Read())
+                    {
+                        questionGroupBackendName = reader["QuestionGroupBackendName"].ToString();
+                        questionBackendName = reader["QuestionBackendName"].ToString();
+                        answerBackendName = reader["AnswerBackendName"].ToString();
+                    }
+                }
+            }
         }
 
         public string LoadTemplateDisplayName(int templateType, int templateID)
         {
-            throw LocalTablesMissing();
+            return LoadName("SELECT DisplayName FROM Templates WHERE [Type] = @Type AND ID = @ID", "@Type", templateType, "@ID", templateID);
         }
 
         public string LoadDimensionAnswerDisplayName(BrandedParadigmPlusDatabaseInfoType type, Guid answerID)
         {
-            throw LocalTablesMissing();
+            string answers = type == BrandedParadigmPlusDatabaseInfoType.WindowSetDimensionDisplayName ? "DimensionAnswers" : "WindowDimensionAnswers";
+            return LoadName("SELECT DisplayName FROM " + answers + " WHERE AnswerID = @AnswerID", "@AnswerID", answerID);
         }
 
         public string LoadMullValueDisplayName(Guid answerID)
         {
-            throw LocalTablesMissing();
+            return LoadName("SELECT DisplayName FROM MullValues WHERE MullID = @MullID", "@MullID", answerID);
         }
 
         public string LoadMullAnswer(int mullAnswerID)
         {
-            throw LocalTablesMissing();
+            return LoadName("SELECT BackendName FROM MullAnswers WHERE AnswerID = @AnswerID", "@AnswerID", mullAnswerID);
         }
 
-        private static Exception LocalTablesMissing()
+        /// <summary>The one name the query reads, given as parameter name and value pairs; empty where there is none.</summary>
+        private string LoadName(string sql, params object[] parameters)
         {
-            return new NotSupportedException("The local ParadigmPlus lookup tables are not available.");
+            if (m_oConnection == null)
+                return String.Empty;
+            using (SqlCommand command = new SqlCommand(sql, m_oConnection))
+            {
+                for (int i = 0; i < parameters.Length; i += 2)
+                    command.Parameters.AddWithValue((string)parameters[i], parameters[i + 1]);
+                return Convert.ToString(command.ExecuteScalar());
+            }
         }
 
         public void Dispose()

@@ -1828,8 +1828,8 @@ namespace WeltaRiaEditor.Data
         /// <param name="NewConfigurationData">XML formatted string </param>
         void SaveNFRCConfiguration(string NewConfigurationData);
 
-        /// <summary> Gets all manufacturer IDs or IA codes </summary>
-        /// <param name="ManufacturerIdentifier"> true to get all manufacturer IDs, false to get all IA Codes </param>
+        /// <summary> Gets all manufacturer IDs or CPD product lines </summary>
+        /// <param name="ManufacturerIdentifier"> true to get all manufacturer IDs, false to get all CPD product lines </param>
         /// <returns> List of All Manufacturer IDs </returns>
         List<string> GetAllCPDValues(bool ManufacturerIdentifier);
 

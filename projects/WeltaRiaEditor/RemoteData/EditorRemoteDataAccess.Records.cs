@@ -8,7 +8,8 @@ namespace WeltaRiaEditor.Data
     /// <summary>
     /// The record locks the editor takes before it edits (Lock.TryAcquireLock, ReleaseLock), over
     /// the AddLock and DeleteLock procedures 173's data access calls for its own locks; a deleted
-    /// template's window and window set rows; the grille question group's order; the step sets.
+    /// template's window and window set rows; a window's standards; the grille question group's
+    /// order; the step sets.
     /// </summary>
     public partial class EditorRemoteDataAccess
     {
@@ -65,6 +66,53 @@ namespace WeltaRiaEditor.Data
                 using (SqlCommand cmd = new SqlCommand("DELETE FROM Windows WHERE WindowID = @ID", conn))
                 {
                     cmd.Parameters.AddWithValue("@ID", windowID);
+                    cmd.ExecuteNonQuery();
+                }
+            }
+        }
+
+        /// <summary>
+        /// The window's standards (WindowStandards by WID) and the window set standards whose xml names
+        /// one of them, the rows the window standards screen deletes with a standard.
+        /// </summary>
+        public void DeleteWindowStandards(int windowID)
+        {
+            using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
+            {
+                conn.Open();
+                var standardIDs = new List<string>();
+                using (SqlCommand cmd = new SqlCommand("SELECT StandardID FROM WindowStandards WHERE WID = @WID", conn))
+                {
+                    cmd.Parameters.AddWithValue("@WID", windowID);
+                    using (SqlDataReader dr = cmd.ExecuteReader())
+                    {
+                        while (dr.Read())
+                            standardIDs.Add(dr.GetGuid(0).ToString());
+                    }
+                }
+                var windowSetStandardIDs = new List<Guid>();
+                using (SqlCommand cmd = new SqlCommand("SELECT StandardID, xml FROM WindowSetStandards", conn))
+                using (SqlDataReader dr = cmd.ExecuteReader())
+                {
+                    while (dr.Read())
+                    {
+                        string xml = Convert.ToString(dr[1]);
+                        if (standardIDs.Exists(id => xml.Contains(id)))
+                            windowSetStandardIDs.Add(dr.GetGuid(0));
+                    }
+                }
+                using (SqlCommand cmd = new SqlCommand("DELETE FROM WindowSetStandards WHERE StandardID = @StandardID", conn))
+                {
+                    cmd.Parameters.Add("@StandardID", SqlDbType.UniqueIdentifier);
+                    foreach (Guid id in windowSetStandardIDs)
+                    {
+                        cmd.Parameters[0].Value = id;
+                        cmd.ExecuteNonQuery();
+                    }
+                }
+                using (SqlCommand cmd = new SqlCommand("DELETE FROM WindowStandards WHERE WID = @WID", conn))
+                {
+                    cmd.Parameters.AddWithValue("@WID", windowID);
                     cmd.ExecuteNonQuery();
                 }
             }

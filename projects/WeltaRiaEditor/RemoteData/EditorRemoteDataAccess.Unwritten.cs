@@ -169,11 +169,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public void DeleteOrUndeleteNFRCRecords(DataTable dt, bool UseDynamicNFRCRatingsTable, bool ShowingDeletedRows, bool DoDelete, HashSet<string> ProductLinesModified)
-        {
-            throw new NotImplementedException();
-        }
-
         public void DeletePriceBook(int id)
         {
             throw new NotImplementedException();
@@ -195,11 +190,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public bool DeleteStepSet(int id)
-        {
-            throw new NotImplementedException();
-        }
-
-        public void DeleteWindowStandards(int windowID)
         {
             throw new NotImplementedException();
         }
@@ -389,11 +379,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public DataTable GetNFRCRatingsForProductLine(string ProductLine, bool UseDynamicNFRCRatingsTable, bool IncludeDeletedRows)
-        {
-            throw new NotImplementedException();
-        }
-
         public DataTable GetNFRCValues(int NFRCGroupID)
         {
             throw new NotImplementedException();
@@ -439,11 +424,6 @@ namespace WeltaRiaEditor.Data
             throw new NotImplementedException();
         }
 
-        public List<RuleLookupColumn> GetRangeAndDimRuleLookupsByUseType(RuleLookupUseTypes useType, int priceBookId)
-        {
-            throw new NotImplementedException();
-        }
-
         public int GetRatioCount(RatioConfiguration ratioConfiguration, string backendName)
         {
             throw new NotImplementedException();
@@ -455,11 +435,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public List<Ratios> GetSpecifyRatios(RatioConfiguration ratioConfiguration, List<int> ratioTypeIDList)
-        {
-            throw new NotImplementedException();
-        }
-
-        public CustomLocation GetStackingForWindowsetCombination(int WSID1, int WSID2)
         {
             throw new NotImplementedException();
         }

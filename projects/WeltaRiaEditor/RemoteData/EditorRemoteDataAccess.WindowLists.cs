@@ -220,6 +220,25 @@ namespace WeltaRiaEditor.Data
         }
 
         /// <summary>
+        /// The stacking the rules give the pair, which the stacking screens compare a custom location
+        /// with to mark it as an override: top where Inclusions stacks the second window set on the
+        /// first, else neither.
+        /// </summary>
+        public CustomLocation GetStackingForWindowsetCombination(int WSID1, int WSID2)
+        {
+            using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
+            {
+                conn.Open();
+                using (SqlCommand cmd = new SqlCommand("SELECT COUNT(*) FROM Inclusions WHERE WindowSetID = @WindowSetID AND WindowSetIncluded = @WindowSetIncluded", conn))
+                {
+                    cmd.Parameters.AddWithValue("@WindowSetID", WSID1);
+                    cmd.Parameters.AddWithValue("@WindowSetIncluded", WSID2);
+                    return Convert.ToInt32(cmd.ExecuteScalar()) > 0 ? CustomLocation.top : CustomLocation.neither;
+                }
+            }
+        }
+
+        /// <summary>
         /// An adapter over the table's columns; a row is added with all of them and deleted by its
         /// window set pair (the stacking screen replaces a pair's rows, it changes none).
         /// </summary>
