@@ -94,6 +94,10 @@ namespace WeltaRia.ScheduleStatus
 			this.dataGridLines.HeaderForeColor = System.Drawing.SystemColors.ControlText;
 			this.dataGridLines.Name = "dataGridLines";
 			this.dataGridLines.ReadOnly = true;
+			this.dataGridTableStyle1.MappingName = "LineItems";
+			this.dataGridTableStyle2.MappingName = "WorkOrders";
+			this.dataGridTableStyle3.MappingName = "Schedules";
+			this.dataGridTableStyle4.MappingName = "Parts";
 			this.dataGridLines.TableStyles.AddRange(new System.Windows.Forms.DataGridTableStyle[] {
 																									   this.dataGridTableStyle1,
 																									   this.dataGridTableStyle2,
@@ -107,7 +111,6 @@ namespace WeltaRia.ScheduleStatus
 																												  this.dataGridTextBoxColumn1,
 																												  this.dataGridTextBoxColumn2});
 			this.dataGridTableStyle1.HeaderForeColor = System.Drawing.SystemColors.ControlText;
-			this.dataGridTableStyle1.MappingName = "LineItems";
 			this.dataGridTableStyle1.ReadOnly = true;
 			// 
 			// dataGridTextBoxColumn1
@@ -130,7 +133,6 @@ namespace WeltaRia.ScheduleStatus
 			this.dataGridTableStyle2.GridColumnStyles.AddRange(new System.Windows.Forms.DataGridColumnStyle[] {
 																												  this.dataGridTextBoxColumn3});
 			this.dataGridTableStyle2.HeaderForeColor = System.Drawing.SystemColors.ControlText;
-			this.dataGridTableStyle2.MappingName = "WorkOrders";
 			this.dataGridTableStyle2.ReadOnly = true;
 			// 
 			// dataGridTextBoxColumn3
@@ -147,7 +149,6 @@ namespace WeltaRia.ScheduleStatus
 																												  this.dataGridTextBoxColumn4,
 																												  this.dataGridTextBoxColumn5});
 			this.dataGridTableStyle3.HeaderForeColor = System.Drawing.SystemColors.ControlText;
-			this.dataGridTableStyle3.MappingName = "Schedules";
 			this.dataGridTableStyle3.ReadOnly = true;
 			// 
 			// dataGridTextBoxColumn4
@@ -171,7 +172,6 @@ namespace WeltaRia.ScheduleStatus
 																												  this.dataGridTextBoxColumn6,
 																												  this.dataGridTextBoxColumn7});
 			this.dataGridTableStyle4.HeaderForeColor = System.Drawing.SystemColors.ControlText;
-			this.dataGridTableStyle4.MappingName = "Parts";
 			this.dataGridTableStyle4.ReadOnly = true;
 			// 
 			// dataGridTextBoxColumn6

@@ -57,9 +57,8 @@ namespace ZALDETIA.PKTesting
 
             // Initialize the variables
             sAppPath = Assembly.GetAssembly(typeof(ZALDETIA.PKTesting.BOMResultsControl)).Location;
-            // The path is cut at the last backslash, leaving the folder of this assembly, and temp
-            // files are created there.
-            sAppPath = sAppPath.Substring(0, sAppPath.LastIndexOf("\\"));
+            // The folder of this assembly: temp files are created there.
+            sAppPath = Path.GetDirectoryName(sAppPath);
 
             // Override display is turned off on both panes because this view only compares
             // results.

@@ -12,7 +12,7 @@ using ZALDETIA.User;
 
 namespace ZALDETIA.SchedulerNET.Tests
 {
-    /// <summary>285's purchase order editor as 117's FormEditPurchaseOrder sets it going, on data handed in.</summary>
+    /// <summary>285's purchase order editor in 117's FormEditPurchaseOrder, on data handed in.</summary>
     public class PurchaseOrderEditorTests
     {
         /// <summary>One vendor (3, Acme) and one branch (4, Main) for every part, at the vendor's price; each part sold by the each.</summary>
@@ -52,15 +52,14 @@ namespace ZALDETIA.SchedulerNET.Tests
             return data;
         }
 
+        /// <summary>As FormScheduler's DisplayPurchaseOrder handler opens it: a new stock order for the lines handed in.</summary>
         private static PurchaseOrderControlRevised Editor(PurchasingData data, List<PurchasedPartsGroup> lines)
         {
-            PurchaseOrderControlRevised editor = new PurchaseOrderControlRevised { IsStock = true };
-            Form host = new Form();
-            host.Controls.Add(editor);
-            host.Show();
             clsApplicationObject app = new clsApplicationObject { User = new clsUser { UserName = "buyer", UserID = Guid.NewGuid() } };
-            editor.Initialize(lines, data, 0, "Acme", "Main", false, 0, new ArrayList(), null, app);
-            return editor;
+            FormEditPurchaseOrder form = new FormEditPurchaseOrder(null, app, data);
+            form.Initialize(0, true, false, "Acme", "Main", lines, new ArrayList());
+            form.Show();
+            return Find<PurchaseOrderControlRevised>(form, "purchaseOrderControlRevised1");
         }
 
         private static T Find<T>(Control control, string name) where T : Control
@@ -78,14 +77,15 @@ namespace ZALDETIA.SchedulerNET.Tests
             Assert.Equal(new[] { "P11", "P12" }, parts.Rows.Cast<DataGridViewRow>().Select(r => Convert.ToString(r.Cells["chPartNumber"].Value)));
             Assert.Equal("$40.00", Find<TextBox>(editor, "txtSubtotal").Text);
 
-            // As 117's form answers the editor's request for a stock part: the part search's pick handed back.
+            // Beside the form's own handler: the request recorded and a pick handed back, as the part search's OK does.
             List<string> asked = new List<string>();
             editor.AddPurchasedPart += (vendor, branch, isStock, vendorID, vendors) =>
             {
                 asked.Add(vendor + " " + branch + " " + isStock + " " + vendorID);
                 editor.AddPurchasedPartGroups(new List<PurchasedPartsGroup> { Line(13, 1, 0) }, PurchaseOrderType.Stock);
             };
-            ((ToolStripDropDownButton)Find<ToolStrip>(editor, "toolBarPart").Items["tlbAdd"]).DropDownItems["tspStock"].PerformClick();
+            // The form's own part search opens first; cancelled, it adds nothing.
+            Assert.Equal(new[] { "Search Items" }, MessageBoxCloser.Answer(((ToolStripDropDownButton)Find<ToolStrip>(editor, "toolBarPart").Items["tlbAdd"]).DropDownItems["tspStock"].PerformClick, dialog => DialogResult.Cancel));
 
             Assert.Equal(new[] { "Acme Main True 3" }, asked);
             Assert.Equal(3, parts.Rows.Count);
@@ -99,7 +99,9 @@ namespace ZALDETIA.SchedulerNET.Tests
         {
             PurchasingData data = Data();
             data.Vendors.Clear();
-            PurchaseOrderControlRevised editor = Editor(data, new List<PurchasedPartsGroup> { Line(11, 2, 0) });
+            PurchaseOrderControlRevised editor = null;
+            Assert.Equal("There is no common vendor for the parts. The purchase order cannot be created.",
+                MessageBoxCloser.Run(() => editor = Editor(data, new List<PurchasedPartsGroup> { Line(11, 2, 0) })));
 
             Assert.False(editor.HasVendors());
             Assert.Equal("Vendor is not selected", MessageBoxCloser.Run(Find<Button>(editor, "btnSave").PerformClick));

@@ -247,6 +247,11 @@ namespace ZALDETIA.ItemMasterControl
         }
         private void DisplayTabDataForCurrentTab()
         {
+            // Mono raises SelectedIndexChanged, with no tab selected, as the constructor clears the tabs.
+            if (m_iCurrentTab < 0)
+            {
+                return;
+            }
             this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 
             //display the current tabs demand/maintenance details
