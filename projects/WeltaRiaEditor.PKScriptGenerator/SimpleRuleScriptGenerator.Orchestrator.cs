@@ -187,7 +187,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
     /// <summary>
     /// The limitation rules' generator the orchestrator starts where the standard PK's parameters
     /// allow limitation rules (ValidVersionForLimitationsRules, which nothing here sets). No part
-    /// holds what a limitation script is made of, so it refuses rather than write one (README row 271).
+    /// holds what a limitation script is made of, so it refuses rather than write one (README).
     /// </summary>
     internal class LimitationScriptGenerator : SimpleRuleScriptGenerator
     {

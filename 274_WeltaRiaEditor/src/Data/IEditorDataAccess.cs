@@ -291,7 +291,7 @@ namespace WeltaRiaEditor.Data
         FullQuestionList LoadAllQuestions(QuestionLevel Level, bool LoadAssignments);
 
         /// <summary>
-        /// Support method to get initial value of ExampleQuestionAnswers/ModificationMethod in the Edit Rule Logic/Mapping
+        /// The display name of a window question's group, with which the global preferences name a nomenclature's header
         /// </summary>
         /// <return>Name of the Group of Question passed in</return>
         string GetQuestionGroupNameForWindowQuestion(Guid questionID);

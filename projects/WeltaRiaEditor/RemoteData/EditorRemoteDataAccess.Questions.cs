@@ -24,6 +24,19 @@ namespace WeltaRiaEditor.Data
             return ReadQuestionGroups("WrappingQuestionGroups");
         }
 
+        public string GetQuestionGroupNameForWindowQuestion(Guid questionID)
+        {
+            using (SqlConnection conn = new SqlConnection(m_sPPlusConnectionString))
+            {
+                conn.Open();
+                using (SqlCommand cmd = new SqlCommand("SELECT QuestionGroups.GroupName FROM Questions INNER JOIN QuestionGroups ON QuestionGroups.GroupID = Questions.GroupID WHERE Questions.QuestionID = @QuestionID", conn))
+                {
+                    cmd.Parameters.AddWithValue("@QuestionID", questionID);
+                    return cmd.ExecuteScalar() as string;
+                }
+            }
+        }
+
         public Dictionary<Guid, List<Question>> GetWindowQuestionsByGroupId(bool multiChoiceOnly)
         {
             return GroupQuestions(ReadQuestions("SELECT QuestionID, GroupID, BackendName, DisplayName, QuestionType FROM Questions", multiChoiceOnly));

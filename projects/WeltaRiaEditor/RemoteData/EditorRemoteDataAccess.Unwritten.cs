@@ -38,9 +38,9 @@ using ZALDETIA.Touchquote.Edit.Core.Models;
 namespace WeltaRiaEditor.Data
 {
     /// <summary>
-    /// The members of IEditorDataAccess that are in no piece of 274's EditorRemoteDataAccess. README
-    /// row 274 names those that first-commit callers call (in parts not yet built); each is to be
-    /// written over the pieces' connection and SQL style when its caller comes into the build.
+    /// The members of IEditorDataAccess that are in no piece of 274's EditorRemoteDataAccess and that
+    /// nothing in the build calls; each is to be written over the pieces' connection and SQL style
+    /// when its caller comes into the build.
     /// </summary>
     public partial class EditorRemoteDataAccess
     {
@@ -405,11 +405,6 @@ namespace WeltaRiaEditor.Data
         }
 
         public List<ProductListTile> GetProductListTileOrder(int productListId)
-        {
-            throw new NotImplementedException();
-        }
-
-        public string GetQuestionGroupNameForWindowQuestion(Guid questionID)
         {
             throw new NotImplementedException();
         }
