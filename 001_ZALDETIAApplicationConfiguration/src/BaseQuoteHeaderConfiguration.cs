@@ -127,6 +127,8 @@ namespace ZALDETIA.ApplicationConfiguration
             int iFieldOrder = 1;
             foreach (System.Xml.XmlNode node in XML.ChildNodes)
             {
+                if (node.NodeType != XmlNodeType.Element)
+                    continue;
                 string sNodeName = node.Name;
                 // Any element whose name contains "Configurable" is loaded as a configurable
                 // field, even one that would otherwise match a case below.
@@ -230,9 +232,10 @@ namespace ZALDETIA.ApplicationConfiguration
 
             foreach (XmlNode child in node.ChildNodes)
             {
-                // sName and iValue persist across children, so a child that is missing Field or
-                // MaxLength reuses the previous child's value. That can produce a duplicate key,
-                // which makes Add throw.
+                // sName and iValue are reset for each child, so a child that is missing Field or
+                // MaxLength is not recorded. A repeated Field name still makes Add throw.
+                sName = "";
+                iValue = 0;
                 StringNode = child.SelectSingleNode("Field");
                 if (StringNode != null)
                 {
