@@ -43,7 +43,7 @@ namespace EldaRix
 			String sLogType = ConfigurationSettings.AppSettings["LogType"];
 			// The comparison ignores case, so "Verbose" and "VERBOSE" both turn on per-call
 			// tracing. Any other value gives simple logging, which records only failures.
-			if (sLogType.ToLower() == "verbose")
+			if (sLogType != null && sLogType.ToLower() == "verbose")
 			{
 				m_CurrentLog = LogType.Verbose;
 			}
