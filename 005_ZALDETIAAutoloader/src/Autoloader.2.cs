@@ -494,7 +494,15 @@ namespace ZALDETIA.Autoloader
                     currentPath = BraberenBasePath + oPKFile.FileName;
                 else
                     currentPath = oPKFile.FileName;
-                retVal = GetFileChunked(ThreadHelper, ref oWriteStream, currentPath);
+                try
+                {
+                    retVal = GetFileChunked(ThreadHelper, ref oWriteStream, currentPath);
+                }
+                finally
+                {
+                    if (oWriteStream != null)
+                        oWriteStream.Close();
+                }
                 allSuccess &= retVal;
                 if (retVal)
                 {
