@@ -414,7 +414,7 @@ namespace ZALDETIA.Autoloader
                                 thisFile = File.ReadAllBytes(sTempPath + fileStruct.FileName);
                             }
 
-                            oAutoloaderLib.WriteFileToCache(BraberenBasePath + fileStruct.FileName, thisFile);
+                            oAutoloaderLib.WriteFileToCache(remainingHostDownloadPath, thisFile);
                         }
                     }
                     else
