@@ -518,6 +518,13 @@ namespace ZALDETIA.Autoloader
    string cacheManagerLockFileInfo = File.ReadAllText(cacheManagerLockFile.FullName);
    //LockContent is of the format <username>:<userId>:<Machine name>
    string[] lockdetails = cacheManagerLockFileInfo.Split(new char[] { ':' });
+   if (lockdetails.Length < 3)
+   {
+    lockedUserName = string.Empty;
+    lockedUserID = Guid.Empty;
+    lockedMachineName = cacheManagerLockFileInfo;
+    return;
+   }
    lockedUserName = lockdetails[0];
    lockedUserID = new Guid(lockdetails[1].ToString());
    lockedMachineName = lockdetails[2];
@@ -698,7 +705,7 @@ namespace ZALDETIA.Autoloader
     }
     finally
     {
-     if (oFileInfo.Directory.GetFiles().Length == 0 && oFileInfo.Directory.GetDirectories().Length == 0)
+     if (oFileInfo.Directory.Exists && oFileInfo.Directory.GetFiles().Length == 0 && oFileInfo.Directory.GetDirectories().Length == 0)
       oFileInfo.Directory.Delete();
     }
    }
@@ -727,7 +734,7 @@ namespace ZALDETIA.Autoloader
     }
     finally
     {
-     if (oFileInfo.Directory.GetFiles().Length == 0 && oFileInfo.Directory.GetDirectories().Length == 0)
+     if (oFileInfo.Directory.Exists && oFileInfo.Directory.GetFiles().Length == 0 && oFileInfo.Directory.GetDirectories().Length == 0)
       oFileInfo.Directory.Delete();
     }
    }
@@ -1389,7 +1396,7 @@ namespace ZALDETIA.Autoloader
 
   /// <summary>
   /// A null, empty or "-1" version means any cache version is acceptable. Otherwise File.ver must
-  /// start with "v2:", the prefix written by UpdateVersionFile, and end with FileVersion. For
+  /// equal "v2:", the prefix written by UpdateVersionFile, followed by FileVersion. For
   /// example, "v2:1.4" matches "1.4". Read errors are retried like the other file operations, and
   /// once retries run out DOES_NOT_EXIST is returned instead of INVALID.
   /// </summary>
@@ -1414,7 +1421,7 @@ namespace ZALDETIA.Autoloader
      {
       String VersionFileData = ReadTextFile(fiVersionFile);
 
-      if (!string.IsNullOrEmpty(VersionFileData) && VersionFileData.StartsWith(VERSION_FILE_VERSION) && VersionFileData.EndsWith(FileVersion))
+      if (!string.IsNullOrEmpty(VersionFileData) && VersionFileData == VERSION_FILE_VERSION + FileVersion)
        eRetVal = AutoloaderCacheCode.VALID;
       else
        eRetVal = AutoloaderCacheCode.INVALID;
