@@ -69,12 +69,8 @@ namespace ZALDETIA.AutoloaderLib
             myXMLFile.Flush();
             byteata = stream.ToArray();
             sBuilder = new System.Text.StringBuilder(byteata.Length);
-            // Bytes become chars one by one, so only single-byte UTF-8 output survives intact;
-            // multi-byte characters turn into several wrong chars.
-            for(int loop=0; loop<byteata.Length;loop++)
-            {
-                sBuilder.Append(Convert.ToChar(byteata[loop]));
-            }
+            // Bytes are decoded as UTF-8, the encoding the writer uses when none is given.
+            sBuilder.Append(System.Text.Encoding.UTF8.GetString(byteata));
             strConfig = sBuilder.ToString();
 	                
             //Close and lose the variable holding our file
