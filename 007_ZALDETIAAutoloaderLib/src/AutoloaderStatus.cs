@@ -642,11 +642,11 @@ namespace ZALDETIA.AutoloaderLib
 
 		private void SetupProgressBar(ProgressBar pbr, int nMin, int nMax, int nBigStep)
 		{
-			// Value is cleared before the new range is applied.
-			pbr.Value = 0;
+			// Value is reset to the start of the new range once it is applied.
 			pbr.Step = nBigStep;
 			pbr.Minimum = nMin;
 			pbr.Maximum = nMax;
+			pbr.Value = nMin;
 			// Repaints right away instead of waiting for the message loop, so progress shows even
 			// while the UI thread stays busy.
 			this.Update();
