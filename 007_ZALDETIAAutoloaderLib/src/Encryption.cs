@@ -67,6 +67,8 @@ namespace ZALDETIA.AutoloaderLib
             byte[] b = System.Text.ASCIIEncoding.ASCII.GetBytes(Key);
             CryptoStream decstream = new CryptoStream(fsin, rdel.CreateDecryptor(b, b), CryptoStreamMode.Read);
             StreamReader srDecrypted = new StreamReader(decstream);
+            try
+            {
 
             // load client config.xml
             StreamReader sr = new StreamReader(ipfilesource);
@@ -83,6 +85,10 @@ namespace ZALDETIA.AutoloaderLib
                 myStream = srDecrypted.ReadLine().Trim();
                 foreach (XmlNode node in root)
                 {
+                    if (node.Attributes == null)
+                    {
+                        continue;
+                    }
                     for (int i = 0; i < node.Attributes.Count; i++)
                     {
                         string att = node.Attributes[i].Name;
@@ -118,21 +124,24 @@ namespace ZALDETIA.AutoloaderLib
 
                             int whitespaceIndex = 0;
                             string repString = "";
-                            if (wrMatches.Count > 0)
+                            if (wrMatches.Count > 0 && wrMatches[0].Index > indexUp)
                             {
                                 whitespaceIndex = wrMatches[0].Index;
                                 repString = myStream.Substring(indexUp + 1, whitespaceIndex - (indexUp + 1));
                             }
-                            else
+                            else if (indexDown > indexUp)
                             {
                                 repString = myStream.Substring(indexUp + 1, indexDown - (indexUp + 1));
                             }
 
-                            myStream = myStream.Replace(repString, val);
+                            if (repString.Length > 0)
+                            {
+                                myStream = myStream.Replace(repString, val);
+                            }
                         }
                     }
                 }
-                returnString = returnString + "\r\n" + myStream;
+                returnString = returnString.Length == 0 ? myStream : returnString + "\r\n" + myStream;
 
             }
             #region ADD NEW CONFIGS
@@ -144,19 +153,24 @@ namespace ZALDETIA.AutoloaderLib
             XmlElement fnode = null;
             foreach (XmlNode node in root)
             {
+                if (node.Attributes == null)
+                {
+                    continue;
+                }
 
                 for (int i = 0; i < node.Attributes.Count; i++)
                 {
                     string att = node.Attributes[i].Name;
                     string val = node.Attributes[i].Value;
 
+                    doubleMatch = false;
                     foreach (XmlNode fnewnode in froot)
                     {
                         if (fnewnode != null)
                         {
                             if (fnewnode.Attributes != null)
                             {
-                                for (int i2 = 0; i2 < fnewnode.Attributes.Count; i2++)
+                                for (int i2 = 0; i2 < fnewnode.Attributes.Count && !doubleMatch; i2++)
                                 {
                                     string att2 = fnewnode.Attributes[i2].Name;
                                     string val2 = fnewnode.Attributes[i2].Value;
@@ -198,8 +212,12 @@ namespace ZALDETIA.AutoloaderLib
             }
 
             #endregion
+            }
+            finally
+            {
             srDecrypted.Close();
             decstream.Close();
+            }
             return returnString;
         } //END DecryptAndUpdateIP()
         #endregion
