@@ -38,8 +38,8 @@ namespace ZALDETIA.AutoloaderLib
 
 		/// <summary>
 		/// Reads the date from the first line's "[...]" prefix. An empty file makes ReadLine return
-		/// null, and that throws outside the try. Note that Replace swaps every "log" in the whole
-		/// path, folders included, so the backup name depends on that text.
+		/// null, and that is caught by the try. Note that Replace swaps every "log" in the file
+		/// name only, so the backup name depends on that text.
 		/// </summary>
 		private void CheckLogFileAge()
 		{
@@ -50,9 +50,9 @@ namespace ZALDETIA.AutoloaderLib
 				StreamReader srLogFile = new StreamReader(this.sFullLogFilePath);
 				string strFirstLine = srLogFile.ReadLine();
 				srLogFile.Close();
-				string strDateTime = strFirstLine.Substring(1, strFirstLine.IndexOf("]")-1);
 				try
 				{
+					string strDateTime = strFirstLine.Substring(1, strFirstLine.IndexOf("]")-1);
 					DateTime logFileDate = DateTime.Parse(strDateTime);
 					DateTime logFileDatePlus30 = logFileDate.AddDays(DAYS_TIL_ROTATE_LOG);
 					// Rotates once the first entry is at least 7 days old. The old .bak is deleted
@@ -60,7 +60,7 @@ namespace ZALDETIA.AutoloaderLib
 					if (logFileDatePlus30 <= DateTime.Today)
 					{
 						FileInfo fileInfo = new FileInfo(sFullLogFilePath);
-						string newFileName = this.sFullLogFilePath.Replace("log", "bak");
+						string newFileName = Path.Combine(Path.GetDirectoryName(this.sFullLogFilePath), Path.GetFileName(this.sFullLogFilePath).Replace("log", "bak"));
 						//Delete the previous backup file
 						if (File.Exists(newFileName))
 						{
@@ -155,12 +155,12 @@ namespace ZALDETIA.AutoloaderLib
 				foreach(XmlNode node in rootNode.ChildNodes)
 				{
 			
-					if(node.Attributes["LogFileName"]!=null)
+					if(node.Attributes!=null && node.Attributes["LogFileName"]!=null)
 					{
 						autoloaderNode = node;
 						foreach(XmlAttribute fnames in autoloaderNode.Attributes)
 						{
-							sReturnValue = fnames.Value;
+							sReturnValue = autoloaderNode.Attributes["LogFileName"].Value;
 							bFoundTag = true;
 							break;
 						}
