@@ -96,8 +96,8 @@ namespace ZALDETIA.AutoloaderLib
 		}
 
 		/// <summary>
-		/// Builds the XML one byte per char, which gives the right text only while every written
-		/// byte is ASCII. Each value sits in a "Value" attribute, and LoadSerialization reads it
+		/// Builds the XML as UTF-8 bytes and decodes them back to text as UTF-8. Each value sits
+		/// in a "Value" attribute, and LoadSerialization reads it
 		/// back by position.
 		/// </summary>
 		public string GetSerialization()
@@ -151,10 +151,7 @@ namespace ZALDETIA.AutoloaderLib
 			array = stream.ToArray();
 
 			System.Text.StringBuilder sb =	new System.Text.StringBuilder(array.Length);
-			for (int index=0; index<array.Length; index++)
-			{
-				sb.Append(Convert.ToChar(array[index]));
-			}
+			sb.Append(System.Text.Encoding.UTF8.GetString(array));
 
 			result = sb.ToString();
 			tw.Close();
