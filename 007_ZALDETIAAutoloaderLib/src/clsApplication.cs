@@ -118,11 +118,8 @@ namespace ZALDETIA.AutoloaderLib
 
 			// create a string from the xml data written to the memory stream
 			sb = new StringBuilder(data.Length);
-			// Each byte becomes one char. Plain ASCII content comes through unchanged.
-			for (int i=0; i<data.Length; i++)
-			{
-				sb.Append(Convert.ToChar(data[i]));
-			}
+			// The writer emits UTF-8, so the bytes are decoded as UTF-8.
+			sb.Append(Encoding.UTF8.GetString(data));
 			sRet = sb.ToString();
 
 			// clean-up
