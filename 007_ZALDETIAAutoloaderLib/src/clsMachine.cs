@@ -206,11 +206,12 @@ namespace ZALDETIA.AutoloaderLib
             myXMLFile.Flush();
             byteata = stream.ToArray();
             sBuilder = new System.Text.StringBuilder(byteata.Length);
-            // Bytes become chars one by one, so only single-byte UTF-8 output survives intact;
-            // multi-byte characters such as in names turn into several wrong chars.
-            for(int loop=0; loop<byteata.Length;loop++)
+            // The UTF-8 output is decoded first, so multi-byte characters such as in names
+            // come through as the right chars.
+            char[] decoded = System.Text.Encoding.UTF8.GetChars(byteata);
+            for(int loop=0; loop<decoded.Length;loop++)
             {
-                sBuilder.Append(Convert.ToChar(byteata[loop]));
+                sBuilder.Append(decoded[loop]);
             }
             strConfig = sBuilder.ToString();
 	                
@@ -284,9 +285,8 @@ namespace ZALDETIA.AutoloaderLib
                 ptNode =pNode.SelectSingleNode("estdownloadtime");
                 try
                 {
-                    // Parsed with the current culture, not the saved one, so a different decimal
-                    // separator can fail and give 0.
-                    float tm = float.Parse(this.GetAttrValue(ptNode, 0));
+                    // Parsed with the saved culture, so its decimal separator is read correctly.
+                    float tm = float.Parse(this.GetAttrValue(ptNode, 0), culture);
                     nMachine.EstDownloadTime = (float)Math.Round(tm,2);
                 }
                 catch(Exception)
