@@ -147,10 +147,13 @@ namespace ZALDETIA.AutoloaderLib
 		/// </summary>
 		private static ManagementBaseObject GetFirstInstance(string sClassName)
 		{
-			ManagementClass mcClass = new ManagementClass(sClassName);
-			ManagementObjectCollection.ManagementObjectEnumerator enumInstances = mcClass.GetInstances().GetEnumerator();
-			enumInstances.MoveNext();
-			return enumInstances.Current;
+			using (ManagementClass mcClass = new ManagementClass(sClassName))
+			using (ManagementObjectCollection mocInstances = mcClass.GetInstances())
+			using (ManagementObjectCollection.ManagementObjectEnumerator enumInstances = mocInstances.GetEnumerator())
+			{
+				enumInstances.MoveNext();
+				return enumInstances.Current;
+			}
 		}
 
 		public void GetProcessorInfo()
@@ -211,7 +214,7 @@ namespace ZALDETIA.AutoloaderLib
 				m_sOSName = sName.Substring(0, sName.IndexOf("|"));
 				m_sOSBuild = moOS.Properties["BuildNumber"].Value.ToString();
 				m_sOSVersion = moOS.Properties["Version"].Value.ToString();
-				m_sOSServicePackVersion = moOS.Properties["CSDVersion"].Value.ToString();
+				m_sOSServicePackVersion = Convert.ToString(moOS.Properties["CSDVersion"].Value);
 				m_sOSManufacturer = moOS.Properties["Manufacturer"].Value.ToString();
 
 				string sLocale = moOS.Properties["Locale"].Value.ToString();
@@ -444,14 +447,11 @@ namespace ZALDETIA.AutoloaderLib
 			xwWriter.WriteEndElement();
 			xwWriter.Flush();
 
-			// Each byte becomes one char, so the string matches the writer's UTF-8 bytes one to
-			// one. No WriteStartDocument call is made, so there is no XML declaration.
+			// The writer's UTF-8 bytes are decoded back to text. No WriteStartDocument call is
+			// made, so there is no XML declaration.
 			byte[] abXml = msBuffer.ToArray();
 			StringBuilder sbXml = new StringBuilder(abXml.Length);
-			foreach (byte bChar in abXml)
-			{
-				sbXml.Append(Convert.ToChar(bChar));
-			}
+			sbXml.Append(Encoding.UTF8.GetString(abXml));
 			string sSerialization = sbXml.ToString();
 
 			xwWriter.Close();
