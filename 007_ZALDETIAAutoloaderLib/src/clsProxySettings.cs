@@ -32,7 +32,7 @@ namespace ZALDETIA.AutoloaderLib
 		/// <summary>
 		/// A missing file leaves the defaults in place, and each absent element leaves its field as
 		/// it was. A malformed file or a non-boolean UseProxySettings value throws, and the reader
-		/// is then left open.
+		/// is closed either way.
 		/// </summary>
 		public void LoadSettings()
 		{
@@ -45,6 +45,8 @@ namespace ZALDETIA.AutoloaderLib
 			XmlNode rootNode;
 
 			XmlTextReader myReader = new XmlTextReader(PROXY_SETTING_FILE);
+			try
+			{
 			myReader.XmlResolver = null;
 			settingsDoc = new XmlDocument();
 			settingsDoc.Load(myReader);
@@ -82,16 +84,20 @@ namespace ZALDETIA.AutoloaderLib
 			if(settingsNode != null)
 				m_sPort = settingsNode.InnerText;
 
-			myReader.Close();
+			}
+			finally
+			{
+				myReader.Close();
+			}
 
 		}
 
 		public void SaveSettings()
 		{
-			// ASCII encoding replaces any non-ASCII character in the values with '?', so such a
-			// value does not come back the same from LoadSettings. The writer overwrites the file
+			// UTF-8 encoding keeps every character in the values, so they come back the same
+			// from LoadSettings. The writer overwrites the file
 			// each time.
-			XmlTextWriter tw = new XmlTextWriter(PROXY_SETTING_FILE, System.Text.Encoding.ASCII);
+			XmlTextWriter tw = new XmlTextWriter(PROXY_SETTING_FILE, System.Text.Encoding.UTF8);
 
 			tw.Formatting = System.Xml.Formatting.Indented;
 
