@@ -772,10 +772,10 @@ namespace ZALDETIA.AutoloaderLib
                         {
                             fi.Delete();
                         }
-                        // If a skipped subfolder survives, this non-recursive delete fails with
-                        // "directory is not empty". That case is handled by the message check
-                        // below.
-                        dir.Delete();
+                        // If a skipped subfolder survives, the folder is left in place and ret
+                        // stays true.
+                        if (dir.GetDirectories().Length == 0)
+                            dir.Delete();
                     }
                     else
                     {
@@ -786,9 +786,8 @@ namespace ZALDETIA.AutoloaderLib
             catch (System.IO.IOException ioeDirNotEmpty)
             {
                 // Only an IOException whose message is exactly this text is swallowed. In that
-                // case ret stays true, so a folder left non-empty (for example because it holds a
-                // skipped path) does not count as a failure. Any other IOException is rethrown
-                // past the general catch below.
+                // case ret stays true, so a folder left non-empty does not count as a failure.
+                // Any other IOException is rethrown past the general catch below.
                 if (ioeDirNotEmpty.Message != "The directory is not empty.\r\n"){
                     throw;
                 }
