@@ -566,8 +566,9 @@ namespace ZALDETIA.AutoloaderLib
 				objMail.Body = "Autoloader failed to update the terminal server located at " + typeof(AutoloaderLib).Assembly.Location + " on " + Environment.MachineName + " with the follow message: \n\n" + Message;
 				objMail.Subject = "Autoloader Failure: " + DateTime.Now.ToString( System.Threading.Thread.CurrentThread.CurrentCulture );
 
-				System.Net.Mail.SmtpClient mailClient = new System.Net.Mail.SmtpClient(EmailServer);
-				mailClient.Send(objMail);
+				using (objMail)
+				using (System.Net.Mail.SmtpClient mailClient = new System.Net.Mail.SmtpClient(EmailServer))
+					mailClient.Send(objMail);
 
 				success = true;
 			}
@@ -603,8 +604,9 @@ namespace ZALDETIA.AutoloaderLib
 				objMail.Body = sMessage;
 				objMail.Subject = " Maximum Throttling Count Exceeded : "  + DateTime.Now.ToString(System.Threading.Thread.CurrentThread.CurrentCulture);
 
-                System.Net.Mail.SmtpClient mailClient = new System.Net.Mail.SmtpClient(EmailServer);
-                mailClient.Send(objMail);
+                using (objMail)
+                using (System.Net.Mail.SmtpClient mailClient = new System.Net.Mail.SmtpClient(EmailServer))
+                    mailClient.Send(objMail);
 
                 success = true;
 			}
@@ -755,9 +757,10 @@ namespace ZALDETIA.AutoloaderLib
 			}
 			finally
 			{
-				// When the connection cannot be created it is still null here, so the Close call
-				// throws out of the finally block.
-				oleConnection.Close();
+				// When the connection cannot be created it is still null here, so there is nothing
+				// to close.
+				if (oleConnection != null)
+					oleConnection.Close();
 			}
 	
 			return retVersion;
@@ -825,7 +828,7 @@ namespace ZALDETIA.AutoloaderLib
 			catch(Exception exc)
 			{
 				if (oLogUtil != null)
-					oLogUtil.PostMessage("Failed to read DatabaseVersion table from " + oleConnection.DataSource + ": " + exc.Message, "AutoloaderLib.GetLocalBraberenDatabaseSchemaVersions");
+					oLogUtil.PostMessage("Failed to read DatabaseVersion table from " + (oleConnection != null ? oleConnection.DataSource : databaseLocation) + ": " + exc.Message, "AutoloaderLib.GetLocalBraberenDatabaseSchemaVersions");
 			}
 			finally
 			{
