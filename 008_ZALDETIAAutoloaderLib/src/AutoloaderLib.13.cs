@@ -101,9 +101,9 @@ namespace ZALDETIA.AutoloaderLib
                         File.Delete(sDatabaseLocation);
                     }
 
-                    if (File.Exists(Path.GetFileNameWithoutExtension(sDatabaseLocation) + ".dat"))
+                    if (File.Exists(Path.Combine(directory, Path.GetFileNameWithoutExtension(sDatabaseLocation) + ".dat")))
                     {
-                        File.Delete(Path.GetFileNameWithoutExtension(sDatabaseLocation) + ".dat");
+                        File.Delete(Path.Combine(directory, Path.GetFileNameWithoutExtension(sDatabaseLocation) + ".dat"));
                     }
 
                     sExceptionMessage = exception.Message + Environment.NewLine + "The local database has been deleted to avoid invalid data.";
@@ -520,7 +520,8 @@ namespace ZALDETIA.AutoloaderLib
             }
             finally
             {
-                objConnection.Close();
+                if (objConnection != null)
+                    objConnection.Close();
 
             }
             return iDBVersionResult;
