@@ -204,7 +204,8 @@ namespace ZALDETIA.AutoloaderLib {
                             break;
                         case "UpgradeButtonTimerSeconds":
                             int iResult = 10;
-                            Int32.TryParse(attr.Value, out iResult);
+                            if (!Int32.TryParse(attr.Value, out iResult))
+                                iResult = 10;
                             this.m_iUpgradeButtonTimer = iResult;
                             break;
                         case "CompactAndRepairBrabeRenDBBeforeUpdate":
@@ -679,6 +680,10 @@ namespace ZALDETIA.AutoloaderLib {
             }
 
             finally {
+                if (oDR != null)
+                    oDR.Dispose();
+                if (oCmd != null)
+                    oCmd.Dispose();
                 if (oConn != null)
                     oConn.Close();
             }
