@@ -378,7 +378,7 @@ namespace ZALDETIA.AutoloaderLib
         }
 
         /// <summary>
-        /// Copies AppPath, DownloadType, ListName, ManifestFileName and UnzipDestination, then adds
+        /// Copies AppPath, DownloadType, ListName, ManifestFileName, UnzipDestination and Version, then adds
         /// a copy of each entry in the same order.
         /// </summary>
         public FileStructList Clone()
@@ -391,6 +391,7 @@ namespace ZALDETIA.AutoloaderLib
             fsl.ListName = ListName;
             fsl.ManifestFileName = this.ManifestFileName;
             fsl.UnzipDestination = this.UnzipDestination;
+            fsl.Version = this.Version;
 
             foreach (FileStruct fileStruct in this)
             {
