@@ -51,8 +51,10 @@ namespace ZALDETIA.AutoloaderLib
                     XSettings.IgnoreWhitespace = true;
                     using (XmlReader XReader = XmlReader.Create(new StringReader(ServerManifest), XSettings))
                     {
-                        while (XReader.Read())
+                        bool skipped = false;
+                        while (skipped || XReader.Read())
                         {
+                            skipped = false;
                             // Only the first attribute of a files element is checked, so a culture
                             // attribute is honoured only when it comes first.
                             if (XReader.Name.ToLower() == "files" && XReader.HasAttributes)
@@ -64,9 +66,9 @@ namespace ZALDETIA.AutoloaderLib
                                     // entries reach LocalFileCheck for a culture not in
                                     // m_alLocalizations.
                                     XReader.Skip();
-                                    // Continue is needed because Skip already leaves the reader on
-                                    // the next node; falling through would test that node without
-                                    // reading it first.
+                                    // Skip already leaves the reader on the next node, so the loop
+                                    // restarts on that node without reading past it.
+                                    skipped = true;
                                     continue; // just skip the whole file-family thing if you don't need it
                                 }
                             }
@@ -622,9 +624,9 @@ namespace ZALDETIA.AutoloaderLib
                     if (!string.IsNullOrEmpty(corruptMessage))
                     {
                         pkManualManifest = string.Empty;
-                        // The success message below is still logged after this one, since the
-                        // method does not return here.
+                        // The method returns here, so a corrupt listing never counts as success.
                         oLogUtil.PostMessage("Product knowledge manifest " + fileName + " is corrupted.", "AutoloaderLib.GetZippedPKManifest");
+                        return;
                     }
 
                     oLogUtil.PostMessage("Successfully retrieved product knowledge manifest " + fileName + " from the cache.", "AutoloaderLib.GetZippedPKManifest");
