@@ -599,6 +599,8 @@ namespace ZALDETIA.AutoloaderLib {
             {
                 iMaxID = 1;
             }
+            reader.Close();
+            cmd.Dispose();
             return iMaxID;
         }
 
