@@ -305,16 +305,21 @@ namespace ZALDETIA.AutoloaderLib
 
             StreamReader rdrFile = new StreamReader(file);
 
-            while (!rdrFile.EndOfStream)
+            try
             {
-                string strInt = rdrFile.ReadLine().Trim();
-                if (strInt.Length > 0)
+                while (!rdrFile.EndOfStream)
                 {
-                    ReturnValue.Add(int.Parse(strInt));
+                    string strInt = rdrFile.ReadLine().Trim();
+                    if (strInt.Length > 0)
+                    {
+                        ReturnValue.Add(int.Parse(strInt));
+                    }
                 }
             }
-
-            rdrFile.Close();
+            finally
+            {
+                rdrFile.Close();
+            }
 
             return ReturnValue;
         }
@@ -798,9 +803,11 @@ namespace ZALDETIA.AutoloaderLib
                 Hashtable manifestVersions = LocalManifestFilesToVersions(localManifest);
                 string basePath = "";
                 bool isZipped = false;
+                bool alreadyAdvanced = false;
 
-                while (srdManifest.Read())
+                while (alreadyAdvanced || srdManifest.Read())
                 {
+                    alreadyAdvanced = false;
                     // A files section whose first attribute is a culture missing from the
                     // installed localizations is skipped with all its files. Only the first
                     // attribute is checked.
@@ -810,6 +817,7 @@ namespace ZALDETIA.AutoloaderLib
                         if (srdManifest.Name.ToLower() == "culture" && !m_alLocalizations.Contains(srdManifest.Value))
                         {
                             srdManifest.Skip();
+                            alreadyAdvanced = true;
                             continue;
                         }
                     }
