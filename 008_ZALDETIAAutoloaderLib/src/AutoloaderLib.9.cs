@@ -285,7 +285,7 @@ namespace ZALDETIA.AutoloaderLib
                                     if (xmlDoc.DocumentElement != null)
                                     {
                                         XmlNodeList nodeList = xmlDoc.DocumentElement.SelectNodes("file");
-                                        if (nodeList != null)
+                                        if (nodeList != null && nodeList.Count > 0)
                                         {
                                             totalFileCount = nodeList.Count;
 
@@ -709,7 +709,7 @@ namespace ZALDETIA.AutoloaderLib
                 if (xmlDoc.DocumentElement != null)
                 {
                     XmlNodeList nodeList = xmlDoc.DocumentElement.SelectNodes("file");
-                    if (nodeList != null)
+                    if (nodeList != null && nodeList.Count > 0)
                     {
                         totalFileCount = nodeList.Count;
 
@@ -933,8 +933,8 @@ namespace ZALDETIA.AutoloaderLib
 
 
 		/// <summary>
-		/// The root is uppercased because LocalFileCheck compares upper-cased full paths against
-		/// these entries. Example: root "C:\App" and entry "\Data\Temp\" give "C:\APP\Data\Temp".
+		/// The whole path is uppercased because LocalFileCheck compares upper-cased full paths against
+		/// these entries. Example: root "C:\App" and entry "\Data\Temp\" give "C:\APP\DATA\TEMP".
 		/// </summary>
 		private void GenerateExclusionListsForLocalManifest(string RootPath, ref List<string> lExcludedDirectories, ref List<string> lExcludedFiles)
         {
@@ -942,7 +942,7 @@ namespace ZALDETIA.AutoloaderLib
             string BasePath = RootPath.EndsWith("\\") ? RootPath : RootPath + "\\";
             for (int i = 0; i < m_lstExcludedLocalManifestDirectories.Count; i++)
             {
-                string Path = BasePath.ToUpper() + (m_lstExcludedLocalManifestDirectories[i].StartsWith("\\") ? m_lstExcludedLocalManifestDirectories[i].TrimStart('\\') : m_lstExcludedLocalManifestDirectories[i]);
+                string Path = (BasePath + (m_lstExcludedLocalManifestDirectories[i].StartsWith("\\") ? m_lstExcludedLocalManifestDirectories[i].TrimStart('\\') : m_lstExcludedLocalManifestDirectories[i])).ToUpper();
 				// The trailing backslash is cut so entries match DirectoryInfo.FullName, which has
 				// none.
 				Path = Path.TrimEnd('\\');
@@ -957,7 +957,7 @@ namespace ZALDETIA.AutoloaderLib
 			//Exclude files
 			for (int i = 0; i < m_lstExcludedLocalManifestFiles.Count; i++)
 			{
-				string Path = BasePath.ToUpper() + (m_lstExcludedLocalManifestFiles[i].StartsWith("\\") ? m_lstExcludedLocalManifestFiles[i].TrimStart('\\') : m_lstExcludedLocalManifestFiles[i]);
+				string Path = (BasePath + (m_lstExcludedLocalManifestFiles[i].StartsWith("\\") ? m_lstExcludedLocalManifestFiles[i].TrimStart('\\') : m_lstExcludedLocalManifestFiles[i])).ToUpper();
 				Path = Path.TrimEnd('\\');
 
 				if (File.Exists(Path) && !lExcludedFiles.Contains(Path))
