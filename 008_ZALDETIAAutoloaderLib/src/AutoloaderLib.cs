@@ -73,9 +73,10 @@ namespace ZALDETIA.AutoloaderLib
         [DllImport("kernel32.dll", SetLastError = true)]
         private static extern int DeviceIoControl(IntPtr hDevice, int dwIoControlCode, IntPtr lpInBuffer, int nInBufferSize, IntPtr lpOutBuffer, int nOutBufferSize, out int lpBytesReturned, IntPtr lpOverlapped);
         /// <summary>
-        /// The default bool marshalling matches the 4-byte Win32 BOOL returned here.
+        /// The return value is a 1-byte BOOLEAN, so it is marshalled as a single byte.
         /// </summary>
         [DllImport("kernel32.dll", SetLastError = true)]
+        [return: MarshalAs(UnmanagedType.I1)]
         public static extern bool CreateSymbolicLink(string lpSymlinkFileName, string lpTargetFileName, int dwFlags);
         
         // This comes from winmetrics.h, and not included in the .NET Framework interop.
@@ -385,7 +386,7 @@ namespace ZALDETIA.AutoloaderLib
         }
 
         public AutoloaderLib( string sessionID, string updateServer, string remoteServer, string secureService, Guid configuratorID, string rootDirectory )
-            : this( sessionID, updateServer, string.Empty, string.Empty, configuratorID, rootDirectory, null )
+            : this( sessionID, updateServer, remoteServer, secureService, configuratorID, rootDirectory, null )
         {
         }
 
@@ -1020,6 +1021,7 @@ namespace ZALDETIA.AutoloaderLib
                         // Any dialog result other than OK, including closing the dialog, means
                         // skip.
                         bSkip = !( oDialog.ShowDialog() == DialogResult.OK );
+                        oDialog.Dispose();
                         UIShown = true;
                     }
                 }
