@@ -176,8 +176,9 @@ namespace ZALDETIA.AutoloaderLib
                 }
                 sValue = m_oDataAccessModule.GetClientsForUser(this.UpdateServer, sSessionID, gUserID);
             }
-            catch
+            catch (Exception ex)
             {
+                PostMessageToLogFile(ex.Message, "AutoloaderLib.GetClientsForUser");
             }
             return sValue;
         }
@@ -204,11 +205,11 @@ namespace ZALDETIA.AutoloaderLib
                 // client's profile, ignoring case.
                 if (bUsingThrottling && (sThrottleProfile.ToLower() == m_sAutoloaderThrottlingProfile.ToLower()))
                 {
-                    bClientException = m_oDataAccessModule.GetAutoloaderThrottleClientExceptions(this.UpdateServer, this.SessionID, sClientIds);
+                    bClientException = m_oDataAccessModule.GetAutoloaderThrottleClientExceptions(this.UpdateServer, sSessionID, sClientIds);
                     if (!bClientException)
                     {
                         int iCount = 0;
-                        iCount = m_oDataAccessModule.GetAutoloaderThrottleRecordCount(UpdateServer, SessionID);
+                        iCount = m_oDataAccessModule.GetAutoloaderThrottleRecordCount(UpdateServer, sSessionID);
 
                         // The limit is reached at equality. For example, with a max of 5, a count
                         // of 5 already counts as exceeded and sends the mail.
@@ -703,8 +704,8 @@ namespace ZALDETIA.AutoloaderLib
                 if (sError != "")
                 {
                     res = true;
-                    // The old manifest is deleted rather than overwritten, so the new file gets a
-                    // fresh creation time for the one-day check above.
+                    // The old manifest is deleted rather than overwritten, and the new file's
+                    // creation time is set explicitly for the one-day check above.
                     var fi = new FileInfo(sFullPath);
                     if (fi.Exists)
                     {
@@ -714,6 +715,7 @@ namespace ZALDETIA.AutoloaderLib
                     StreamWriter sw = fi.CreateText();
                     sw.Write(sError);
                     sw.Close();
+                    System.IO.File.SetCreationTime(sFullPath, System.DateTime.Now);
                 }
             }
             else
@@ -940,6 +942,10 @@ namespace ZALDETIA.AutoloaderLib
 
             bool result = false;
 
+            if (m_oDataAccessModule == null)
+            {
+                InitDataAccessModule();
+            }
             // A failed count returns false, so "not empty" also covers "could not tell".
             if (m_oDataAccessModule.GetFileCount(ref countOfFiles, directoryPath, string.Empty) ==
                     AutoloaderCacheCode.Success)
