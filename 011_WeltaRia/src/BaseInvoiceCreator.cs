@@ -591,10 +591,9 @@ namespace WeltaRia
                                     using (MemoryStream ms = new MemoryStream())
                                     {
                                         bmpReturn.Save(ms, ImageFormat.Png);
-                                        // GetBuffer returns the whole internal buffer, which can
-                                        // include unused bytes past the PNG data. Those bytes end
-                                        // up in the Base64 string.
-                                        PictureFile = Convert.ToBase64String(ms.GetBuffer());
+                                        // ToArray copies only the bytes written, so the Base64
+                                        // string holds just the PNG data.
+                                        PictureFile = Convert.ToBase64String(ms.ToArray());
                                     }
                                 }
                             }
@@ -604,6 +603,7 @@ namespace WeltaRia
                             StreamWriter streamWiter = new StreamWriter("error.log");
                             streamWiter.WriteLine(ex.Message + ex.StackTrace);
                             streamWiter.Close();
+                            PictureFile = "";
                         }
                     }
                 }
@@ -628,7 +628,7 @@ namespace WeltaRia
                     using (MemoryStream ms = new MemoryStream())
                     {
                         image.Save(ms, ImageFormat.Png);
-                        PictureFile = Convert.ToBase64String(ms.GetBuffer());
+                        PictureFile = Convert.ToBase64String(ms.ToArray());
                     }
                 }
 
@@ -736,10 +736,9 @@ namespace WeltaRia
                     try
                     {
                         // With no match, the customer share is scaled by CustomerPrice/ListPrice.
-                        // For example, 50 * 900 / 1000 gives 45. Double division by zero does not
-                        // throw, so when ListPrice is 0 this gives Infinity or NaN rather than
-                        // reaching the catch.
-                        variableCustomerMod = (((nv.ValueD) * oLI.CustomerPrice) / (oLI.ListPrice)).ToString();
+                        // For example, 50 * 900 / 1000 gives 45. A ListPrice of 0 uses the
+                        // modifier value as it is.
+                        variableCustomerMod = (oLI.ListPrice != 0 ? (((nv.ValueD) * oLI.CustomerPrice) / (oLI.ListPrice)) : nv.ValueD).ToString();
                     }
                     catch
                     {
@@ -766,7 +765,7 @@ namespace WeltaRia
                     {
                         // The dealer share is scaled by DealerPrice/ListPrice in the same way. For
                         // example, 50 * 800 / 1000 gives 40.
-                        tmpCalcPrice = ((nv.ValueD) * oLI.DealerPrice) / (oLI.ListPrice);
+                        tmpCalcPrice = oLI.ListPrice != 0 ? ((nv.ValueD) * oLI.DealerPrice) / (oLI.ListPrice) : nv.ValueD;
                         variableDealerMod = tmpCalcPrice.ToString();
                     }
                     catch
@@ -869,10 +868,20 @@ namespace WeltaRia
                 InstallationChargeLineItemHeight = string.Empty;
                 InstallChargesLIDealerLaborTotal = string.Empty;
                 InstallChargesLIDealerMaterialTotal = string.Empty;
+                InstallChargesLIDealerLaborTaxTotal = string.Empty;
+                InstallChargesLIDealerMaterialTaxTotal = string.Empty;
+                InstallChargesLIDealerTaxTotal = string.Empty;
+                InstallChargesLIDealerPreTaxTotal = string.Empty;
                 InstallChargesLIDealerTotal = string.Empty;
                 InstallChargesLICustomerLaborTotal = string.Empty;
                 InstallChargesLICustomerMaterialTotal = string.Empty;
+                InstallChargesLICustomerLaborTaxTotal = string.Empty;
+                InstallChargesLICustomerMaterialTaxTotal = string.Empty;
+                InstallChargesLICustomerTaxTotal = string.Empty;
+                InstallChargesLICustomerPreTaxTotal = string.Empty;
                 InstallChargesLICustomerTotal = string.Empty;
+                InstallChargesLICustomerQuoteDiscountTotal = string.Empty;
+                InstallChargesLIDealerQuoteDiscountTotal = string.Empty;
             }
 
             LineItemCancelled = oLI.Canceled;
