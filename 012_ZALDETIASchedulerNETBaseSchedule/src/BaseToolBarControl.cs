@@ -365,12 +365,12 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 		#region Event Handlers
 		private void ToolStripButtonXml_Click(object sender, System.EventArgs e)
 		{
-			ReportXmlButtonClick();
+			if (ReportXmlButtonClick != null) ReportXmlButtonClick();
 		}
 
 		private void ToolStripButtonReports_Click(object sender, System.EventArgs e)
 		{
-			ReportButtonClick();
+			if (ReportButtonClick != null) ReportButtonClick();
 		}
 
 		private void ToolStripButtonModel_Click(object sender, System.EventArgs e)
@@ -380,7 +380,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
 		private void ToolStripButtonRefresh_Click(object sender, System.EventArgs e)
 		{
-			RefreshClick(sender, e);
+			if (RefreshClick != null) RefreshClick(sender, e);
 		}
 
 		private void ToolStripButtonBarcoding_Click(object sender, System.EventArgs e)
