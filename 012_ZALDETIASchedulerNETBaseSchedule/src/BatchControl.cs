@@ -149,7 +149,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			System.Collections.ArrayList arrayList = new System.Collections.ArrayList();
 			System.Collections.Generic.List<SchedulerActiveReportTypes> list = new System.Collections.Generic.List<SchedulerActiveReportTypes>();
 			list.Add(SchedulerActiveReportTypes.BatchList);
-			arrayList = this.m_oDataAccess.GetScheduleReportsForMasterSchedule(this.m_oCurrentSchedule.ScheduleID, list);
+			arrayList = this.m_oDataAccess.GetScheduleReportsForMasterSchedule((this.m_oCurrentSchedule != null) ? this.m_oCurrentSchedule.ScheduleID : 0, list);
 			ViewReportingLogic viewReportingLogic = new ViewReportingLogic(this.m_oDataAccess, this.m_oConfig, this.m_clsAppObject);
 			viewReportingLogic.IsPrintedFromSchedules = true;
 			viewReportingLogic.ViewReportingLogicGetPathFile += new OnViewReportingLogicGetPathFile(this.GetPathFile);
@@ -264,10 +264,12 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 					{
 						ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.ReportingHelper.AddDataSourceInfo(ref text2, schedulerActiveReport, this.m_clsAppObject.User, this.m_oDataAccess);
 					}
-					System.IO.StreamWriter streamWriter = System.IO.File.CreateText(text);
-					streamWriter.Write(text2);
-					streamWriter.Flush();
-					streamWriter.Close();
+					using (System.IO.StreamWriter streamWriter = System.IO.File.CreateText(text))
+					{
+						streamWriter.Write(text2);
+						streamWriter.Flush();
+						streamWriter.Close();
+					}
 				}
 				else
 				{
