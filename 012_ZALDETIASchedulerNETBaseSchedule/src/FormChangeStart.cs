@@ -345,7 +345,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         {
             if (m_oSchedConfig.UseWorkCalendar)
             {
-                ctlWorkOrderAssembliesChart1.Initialize(StartDateDetails,m_oBaseDataAccess.GetExclusionDates(DateTime.MinValue, DateTime.MaxValue), m_oBaseDataAccess.GetExclusionDatesForMasterSchedules(DateTime.MinValue, DateTime.MinValue), true, m_clsAppObject.AppConfig.ShowAssemblyDescription);
+                ctlWorkOrderAssembliesChart1.Initialize(StartDateDetails,m_oBaseDataAccess.GetExclusionDates(DateTime.MinValue, DateTime.MaxValue), m_oBaseDataAccess.GetExclusionDatesForMasterSchedules(DateTime.MinValue, DateTime.MaxValue), true, m_clsAppObject.AppConfig.ShowAssemblyDescription);
             }
             else 
             {
