@@ -942,10 +942,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 					IActiveReport oActiveReport = (IActiveReport)oListViewItem.Tag;
 					if (CheckOnLinkToReportListGroupList(ScheduleLinkType.Paperwork, Convert.ToInt32(oActiveReport.ID), ItemID))
 					{
-						if (!oListViewItem.Checked)
-							oListViewItem.Checked = true;
-						else
-							oListViewItem.Checked = false;
+						oListViewItem.Checked = Checked;
 					}
 				}
 			}
@@ -958,10 +955,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 					MachineSchedule oMachineSchedule = (MachineSchedule)oListViewItem.Tag;
 					if (CheckOnLinkToReportListGroupList(ScheduleLinkType.Machine, oMachineSchedule.MachineID, ItemID))
 					{
-						if (!oListViewItem.Checked)
-							oListViewItem.Checked = true;
-						else
-							oListViewItem.Checked = false;
+						oListViewItem.Checked = Checked;
 					}
 				}
 			}
@@ -974,10 +968,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     IActiveReport oActiveReport = (IActiveReport)oListViewItem.Tag;
                     if (CheckOnLinkToReportListGroupList(ScheduleLinkType.Label, Convert.ToInt32(oActiveReport.ID), ItemID))
                     {
-                        if (!oListViewItem.Checked)
-                            oListViewItem.Checked = true;
-                        else
-                            oListViewItem.Checked = false;
+                        oListViewItem.Checked = Checked;
                     }
                 }
             }
@@ -990,10 +981,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     IActiveReport oActiveReport = (IActiveReport)oListViewItem.Tag;
                     if (CheckOnLinkToReportListGroupList(ScheduleLinkType.CutList, Convert.ToInt32(oActiveReport.ID), ItemID))
                     {
-                        if (!oListViewItem.Checked)
-                            oListViewItem.Checked = true;
-                        else
-                            oListViewItem.Checked = false;
+                        oListViewItem.Checked = Checked;
                     }
                 }
             }
@@ -1168,6 +1156,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 oActiveReport.QuantityToPrint = oFormSetSelectedItems.SelectedItems;
                 oListViewItem.SubItems[2].Text = oFormSetSelectedItems.SelectedItems.ToString();
             }
+            oFormSetSelectedItems.Dispose();
         }
 
         private void miQuantityToPrintLabel_Click(object sender, System.EventArgs e)
@@ -1189,6 +1178,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 oActiveReport.QuantityToPrint = oFormSetSelectedItems.SelectedItems;
                 oListViewItem.SubItems[2].Text = oFormSetSelectedItems.SelectedItems.ToString();
             }
+            oFormSetSelectedItems.Dispose();
         }
 
 		#endregion
@@ -1233,6 +1223,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 oActiveReport.QuantityToPrint = oFormSetSelectedItems.SelectedItems;
                 oListViewItem.SubItems[2].Text = oFormSetSelectedItems.SelectedItems.ToString();
             }
+            oFormSetSelectedItems.Dispose();
         }
 		#endregion
 
