@@ -268,6 +268,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised {
 								node.Name = pool.LaborPoolID.ToString();
 
 								groupNode.Nodes.Add(node);
+								laborPoolsAdded.Add(pool.LaborPoolID);
 							}
 						}
 					}
@@ -282,11 +283,13 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised {
 				if (m_oSelectedNode != null) {
 					TreeNode nodeToSelect = null;
 					if (m_oSelectedNode.Parent != null) {
-						TreeNode parentNode = tvLaborPools.Nodes[tvLaborPools.Nodes.IndexOfKey(m_oSelectedNode.Parent.Name)];
-						nodeToSelect = parentNode.Nodes[parentNode.Nodes.IndexOfKey(m_oSelectedNode.Name)];
+						TreeNode parentNode = tvLaborPools.Nodes[m_oSelectedNode.Parent.Name];
+						if (parentNode != null) {
+							nodeToSelect = parentNode.Nodes[m_oSelectedNode.Name];
+						}
 
 					} else {
-						nodeToSelect = tvLaborPools.Nodes[tvLaborPools.Nodes.IndexOfKey(m_oSelectedNode.Name)];
+						nodeToSelect = tvLaborPools.Nodes[m_oSelectedNode.Name];
 					}
 
 					if (nodeToSelect != null) {
@@ -839,19 +842,23 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised {
 					oStartDate = tag.StartDate;
 					oShiftID = tag.ShiftID;
 
-					if (tag is AssemblyToScheduleViewTag) {
-						if (oMasterSchedule == null) {
-							oMasterSchedule = m_oDataAccess.GetMasterSchedule(((AssemblyToScheduleViewTag)tag).ScheduleID);
-						} else if (oMasterSchedule.ScheduleID != ((AssemblyToScheduleViewTag)tag).ScheduleID) {
-							MessageBox.Show("The selected lines are not all on the same Schedule.  The Start Date cannot be changed.", "");
-							return;
-						}
-					}
-
 					for (int tagIndex = 0; tagIndex < items.Count; tagIndex++) {
 						IViewTag tmpTag = items[tagIndex];
+						if (tmpTag is AssemblyToScheduleViewTag) {
+							if (oMasterSchedule == null) {
+								oMasterSchedule = m_oDataAccess.GetMasterSchedule(((AssemblyToScheduleViewTag)tmpTag).ScheduleID);
+							} else if (oMasterSchedule.ScheduleID != ((AssemblyToScheduleViewTag)tmpTag).ScheduleID) {
+								MessageBox.Show("The selected lines are not all on the same Schedule.  The Start Date cannot be changed.", "");
+								return;
+							}
+						}
 						lstWorkOrderIds.Add(tmpTag.WorkOrderID);
 					}
+				}
+
+				if (oMasterSchedule == null) {
+					MessageBox.Show("The selected lines are not on a Schedule.  The Start Date cannot be changed.", "");
+					return;
 				}
 
 				FormChangeStart frm = new FormChangeStart();
@@ -1082,6 +1089,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised {
 							frmViewInventory.Dispose();
 						}
 					} catch (Exception ex) {
+						result = DialogResult.Cancel;
 						ErrorHandler handle = new ErrorHandler(ex);
 						handle.ShowDialog();
 						handle.Dispose();
