@@ -159,7 +159,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         /// <summary>
         /// Applies the link rules after one item of the given type changes. Items of the same type
         /// whose link runs from ItemID take the new state; items of the other three types whose
-        /// link runs to ItemID are toggled from their current state instead of set.
+        /// link runs to ItemID take the new state as well.
         /// </summary>
         private void CheckAllListView(int ItemID, ScheduleLinkType oScheduleLinkType, bool Checked)
         {
@@ -261,16 +261,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                                 Convert.ToInt32(oIActiveReport.ID),
                                                 ItemID))
                     {
-                        // This flips the current state rather than copying Checked, so a row
-                        // already in the new state ends up in the opposite one.
-                        if (lvItem.Checked == false)
-                        {
-                            lvItem.Checked = true;
-                        }
-                        else
-                        {
-                            lvItem.Checked = false;
-                        }
+                        // This copies Checked, so the linked row takes the state the user chose.
+                        lvItem.Checked = Checked;
                     }
                 }
             }
@@ -286,14 +278,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                                 oMachineSchedule.MachineID,
                                                 ItemID))
                     {
-                        if (lvItem.Checked == false)
-                        {
-                            lvItem.Checked = true;
-                        }
-                        else
-                        {
-                            lvItem.Checked = false;
-                        }
+                        lvItem.Checked = Checked;
                     }
                 }
             }
@@ -309,14 +294,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                                 Convert.ToInt32(oIActiveReport.ID),
                                                 ItemID))
                     {
-                        if (lvItem.Checked == false)
-                        {
-                            lvItem.Checked = true;
-                        }
-                        else
-                        {
-                            lvItem.Checked = false;
-                        }
+                        lvItem.Checked = Checked;
                     }
                 }
             }
@@ -332,14 +310,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                                 Convert.ToInt32(oIActiveReport.ID),
                                                 ItemID))
                     {
-                        if (lvItem.Checked == false)
-                        {
-                            lvItem.Checked = true;
-                        }
-                        else
-                        {
-                            lvItem.Checked = false;
-                        }
+                        lvItem.Checked = Checked;
                     }
                 }
             }
