@@ -257,6 +257,13 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 ErrorHandler ErrBox = new ErrorHandler(exc_error);
                 ErrBox.ShowDialog();
                 ErrBox.Dispose();
+                if (OutPut.Tables["ShipEmailFax"] == null)
+                {
+                    DataTable dtEmpty = OutPut.Tables.Add("ShipEmailFax");
+                    dtEmpty.Columns.Add("ClientName");
+                    dtEmpty.Columns.Add("Email");
+                    dtEmpty.Columns.Add("Fax");
+                }
             }
             finally
             {
@@ -342,6 +349,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 SQLCmd.Parameters["@SessionID"].Value = g;
 
                 SQLCmd.ExecuteNonQuery();
+                IsDirty = false;
             }
             catch (Exception exc_error)
             {
@@ -459,6 +467,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                             ErrorHandler ErrBox = new ErrorHandler(exc_error);
                             ErrBox.ShowDialog();
                             ErrBox.Dispose();
+                            return;
                         }
                     }
                 }
@@ -816,7 +825,6 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             Cursor.Current = Cursors.WaitCursor;
            
             SaveETADataPerWOG();
-            IsDirty = false;
             
             Cursor.Current = Cursors.Default;
         }
