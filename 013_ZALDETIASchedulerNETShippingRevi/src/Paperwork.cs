@@ -171,12 +171,19 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         }
                         else
                         {
-                            // In report-view mode the whole view is grouped, not just this
-                            // shipment's orders. GroupSplittedWorkOrders also removes duplicate
-                            // line items from oView itself, so later shipments in the loop see the
-                            // reduced view.
-                            GroupSplittedWorkOrders(oView);
-                            alCustomers = GroupWorkOrdersByCustomer(oView);
+                            // In report-view mode only this shipment's orders are grouped.
+                            // GroupSplittedWorkOrders removes duplicate line items from that
+                            // per-shipment view, so oView itself keeps all items.
+                            IView oShipmentView = oView.CloneMe();
+                            oShipmentView.ViewItems.Clear();
+                            for (int ind = 0; ind < oView.ViewItems.Count; ind++)
+                            {
+                                ViewItem oItem = (ViewItem)oView.ViewItems[ind];
+                                if (IsOrderInShipment(((WorkOrderViewTag)oItem.Tag).WorkOrder, oShipment))
+                                    oShipmentView.ViewItems.Add(oItem);
+                            }
+                            GroupSplittedWorkOrders(oShipmentView);
+                            alCustomers = GroupWorkOrdersByCustomer(oShipmentView);
                         }
 
                         wr.WriteStartElement("PackingSlip");
@@ -196,6 +203,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                             for (int j = 0; j < alCustomers.Count; j++)
                             {
                                 List<WorkOrderGroup> order = new List<WorkOrderGroup>();
+                                List<WorkOrder> orderItems = new List<WorkOrder>();
                                 CustomerWorkOrders oCW = (CustomerWorkOrders)alCustomers[j];
                                 wr.WriteStartElement("Customer");
                                 GenerateCustomerInfo(wr, oCW.CustInfo);
@@ -255,15 +263,16 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                         oOrder.WorkOrderNumber = oWOG.WorkOrderGroupNumber;
                                         oWOG.WorkOrders.Add(oOrder);
                                         order.Add(oWOG);
+                                        orderItems.Add(oOrder);
                                     }
                                 }
-                                // Each group's first work order is written with the group's
+                                // Each listed work order is written with its group's
                                 // combined comment. Comments appended after the group was added
                                 // are included, because the group object is shared.
-                                foreach (WorkOrderGroup group in order)
+                                for (int m = 0; m < order.Count; m++)
                                 {
-                                    WorkOrder workOrder = group.WorkOrders[0];
-                                    workOrder.Comment = group.Comment;
+                                    WorkOrder workOrder = orderItems[m];
+                                    workOrder.Comment = order[m].Comment;
                                     wr.WriteStartElement("WorkOrder");
                                     GenerateWorkOrder(wr, workOrder, oShipment);
                                     wr.WriteEndElement(); // END WorkOrder element.
@@ -365,6 +374,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             // both loops stay valid while scanning.
             IView WorkOrderGroupsNeedsToBeRemoved = oView.CloneMe();
             SqlConnection connection = (SqlConnection)m_oDataAccess.GetConnection(BaseDataAccess.DatabaseConnectionOption.NewConnection);
+            try
+            {
             for (int k = 0; k < oView.ViewItems.Count; k++)
             {
                 int SplitNumber = 0;
@@ -412,11 +423,14 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         mainorder.WorkOrderQty = mainorder.Quantity;
                 }
             }
-            // The connection is disposed only on the normal path; an exception from the data calls
-            // above leaves it open.
-            if (connection != null)
+            }
+            finally
             {
-                connection.Dispose();
+                // The connection is disposed even when a data call above throws.
+                if (connection != null)
+                {
+                    connection.Dispose();
+                }
             }
             for (int a = 0; a < WorkOrderGroupsNeedsToBeRemoved.ViewItems.Count; a++)
             {
@@ -1153,21 +1167,46 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         }
 
         /// <summary>
-        /// Changes a field name into a name usable as an element name. The ampersand must be
-        /// replaced first so the entities added after it are not escaped again.
+        /// Returns true when the order belongs to one of the shipment's groups, matched the same
+        /// way as in the default layout.
+        /// </summary>
+        private static bool IsOrderInShipment(WorkOrder oScheOrder, Shipment oShipment)
+        {
+            for (int j = 0; j < oShipment.WorkOrderGroups.Count; j++)
+            {
+                WorkOrderGroup oOrderGroup = oShipment.WorkOrderGroups[j];
+                if (oShipment.ShipmentNumber == 0)
+                {
+                    for (int k = 0; k < oOrderGroup.WorkOrders.Count; k++)
+                    {
+                        if (oScheOrder.LineItemID == oOrderGroup.WorkOrders[k].LineItemID)
+                            return true;
+                    }
+                }
+                else if (oScheOrder.WorkOrderGroupID == oOrderGroup.ID)
+                {
+                    return true;
+                }
+            }
+            return false;
+        }
+
+        /// <summary>
+        /// Changes a field name into a name usable as an element name. Characters not allowed
+        /// in element names, and some punctuation, are removed.
         /// </summary>
         private static string EscapeXMLStartElement(string strValue)
         {
-            strValue = strValue.Replace("&", "&amp;");	// Must be first replacement!!
-            strValue = strValue.Replace("<", "&lt;");
-            strValue = strValue.Replace(">", "&gt;");
-            strValue = strValue.Replace("\"", "&quot;");
-            strValue = strValue.Replace("'", "&apos;");
+            strValue = strValue.Replace("&", "");	// Removed like the other invalid characters.
+            strValue = strValue.Replace("<", "");
+            strValue = strValue.Replace(">", "");
+            strValue = strValue.Replace("\"", "");
+            strValue = strValue.Replace("'", "");
             strValue = strValue.Replace(" ", "");
             strValue = strValue.Replace("(", "");
             strValue = strValue.Replace(")", "");
             strValue = strValue.Replace("/", "");
-            strValue = strValue.Replace("\\", "\\\\");
+            strValue = strValue.Replace("\\", "");
             strValue = strValue.Replace(",", "");
             strValue = strValue.Replace("#", "");
             return strValue;
