@@ -467,6 +467,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 		{
 			this.rbtnMove.Checked = true;
 			this.rbtnRemove.Checked = false;
+			cbxMove_SelectedIndexChanged(this.cbxMove, EventArgs.Empty);
 			this.cbxMove.Enabled = true;			
 		}
 
