@@ -320,6 +320,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                 popup = null;
                                 m_oDataAccess.SendWorkOrdersToShipDateComQueue(woWithChangedShipDate, notes);
                             }
+                            else
+                                popup.Dispose();
                         }
                     }
                 }
