@@ -363,6 +363,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             ZALDETIA.SchedulerNET.ShippingRevised.frmShowPhotosAndSignedDocs Form1 = new ZALDETIA.SchedulerNET.ShippingRevised.frmShowPhotosAndSignedDocs(m_oDataAccess, m_oShipment.ID);
             // Modal, so the summary cannot change shipment while the viewer is open.
             Form1.ShowDialog();
+            Form1.Dispose();
         }
     }
 }
