@@ -324,6 +324,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     // GetPathFile is the handler through which this instance gets the path of the
                     // XML file for each report it runs.
                     m_oViewReportingLogic.ViewReportingLogicGetPathFile += new OnViewReportingLogicGetPathFile(GetPathFile);
+                    m_oUsedReportingLogics.Add(m_oViewReportingLogic);
                 }
 
                 if (viewOnly)
@@ -374,6 +375,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         {
                             m_oViewReportingLogic.ViewReportWithoutCreatingDataWithDataSourcePath(report);
                         }
+                        shipDateCommunicationReports = new ArrayList();
                     }
                 }
                 else
@@ -413,6 +415,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                             m_oViewReportingLogic.AddDataSourcePath(CreateShipDateCommunicationXML(quoteID));
                         }
                         m_oViewReportingLogic.PrintReportsWithoutCreatingDataWithDataSourcePath(shipDateCommunicationReports);
+                        shipDateCommunicationReports = new ArrayList();
                     }
                 }
                 // Cleared after each shipment, so the next shipment gets a fresh instance with its
@@ -560,6 +563,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
             XmlTextWriter myXmlTextWriter = new XmlTextWriter(Path, null);
             myXmlTextWriter.Formatting = Formatting.Indented;
+            try
+            {
 
             myXmlTextWriter.WriteStartElement("ExceptionReports");
             for (int idxShipment = 0; idxShipment < oShipmentList.Count; idxShipment++)
@@ -739,7 +744,11 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
             myXmlTextWriter.WriteEndElement();
             myXmlTextWriter.Flush();
-            myXmlTextWriter.Close();
+            }
+            finally
+            {
+                myXmlTextWriter.Close();
+            }
             myXmlTextWriter = null;
 
             // Resets the counts set above, so the next run of this report starts from zero on the
@@ -1320,18 +1329,17 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         /// </summary>
         private static string EscapeXMLStartElement(string strValue)
         {
-            // "&" is replaced first so the ampersands added by the later replacements are not
-            // escaped a second time.
-            strValue = strValue.Replace("&", "&amp;");
-            strValue = strValue.Replace("<", "&lt;");
-            strValue = strValue.Replace(">", "&gt;");
-            strValue = strValue.Replace("\"", "&quot;");
-            strValue = strValue.Replace("'", "&apos;");
+            // Characters that cannot appear in an element name are removed.
+            strValue = strValue.Replace("&", "");
+            strValue = strValue.Replace("<", "");
+            strValue = strValue.Replace(">", "");
+            strValue = strValue.Replace("\"", "");
+            strValue = strValue.Replace("'", "");
             strValue = strValue.Replace(" ", "");
             strValue = strValue.Replace("(", "");
             strValue = strValue.Replace(")", "");
             strValue = strValue.Replace(@"/", "");
-            strValue= strValue.Replace(@"\", @"\\");
+            strValue= strValue.Replace(@"\", @"");
             strValue = strValue.Replace(@",", @"");
             strValue = strValue.Replace(@"#", @"");
             return strValue;
@@ -1383,9 +1391,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         private void ShippingReportSelection_FormClosing(object sender, FormClosingEventArgs e)
         {
             //delete the temp files created for the report
-            if (m_oViewReportingLogic != null)
+            foreach (ViewReportingLogic reportingLogic in m_oUsedReportingLogics)
             {
-                m_oViewReportingLogic.DeleteDataSourceFiles();
+                reportingLogic.DeleteDataSourceFiles();
             }
         }
 
@@ -1832,6 +1840,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         private clsUser m_oUser;
         private Paperwork m_oPaperwork;
         private ViewReportingLogic m_oViewReportingLogic;
+        private List<ViewReportingLogic> m_oUsedReportingLogics = new List<ViewReportingLogic>();
         /// <summary>
         /// Stays true until Initialize finds a selected shipment with at least one work order
         /// group. While it is true, no printed flags are written.
