@@ -263,6 +263,17 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 			StringBuilder sbAssemblySequenceIDs = new StringBuilder();
 			StringBuilder sbAddToShipmentIDs = new StringBuilder();
 			StringBuilder sbCurrentShipmentIDs = new StringBuilder();
+			// Every sequence being split needs a target shipment. This is checked before anything
+			// is written, so a refused split leaves no history or working-table rows behind.
+			foreach (ListViewItem lvCheck in lvWorkOrders.Items)
+			{
+				WorkOrder oCheckWO = (WorkOrder)lvCheck.Tag;
+				if (oCheckWO.Assemblies != null && oCheckWO.Assemblies.Cast<AssemblySequence>().Any(a => a.AddToNewShipment && a.AddToNewShipmentID == 0))
+				{
+					MessageBox.Show("Please specify a shipment for every assembly sequence that is being split.", "Split Assemblies", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+					return;
+				}
+			}
 			// Every batch is written under this one session ID, so SplitAssemblies processes them
 			// all at once at the end.
 			Guid gSessionID = Guid.NewGuid();
@@ -271,20 +282,13 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 				WorkOrder oWO = (WorkOrder)lv.Tag;
 				// Used only for the history text. It is the default shipment unless a checked
 				// sequence exists, in which case it is the target of the last checked one.
-				int ShipmentID = m_oDefaultShipment.ID;
+				int ShipmentID = m_oDefaultShipment != null ? m_oDefaultShipment.ID : 0;
 				if (oWO.Assemblies != null && oWO.Assemblies.Count > 0)
 				{
 					foreach (AssemblySequence oAS in oWO.Assemblies)
 					{
 						if (oAS.AddToNewShipment)
 						{
-							// Returning here leaves the dialog open. Batches already written under
-							// this session ID are not passed to SplitAssemblies.
-							if (oAS.AddToNewShipmentID == 0)
-							{
-								MessageBox.Show("Please specify a shipment for every assembly sequence that is being split.", "Split Assemblies", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
-								return;
-							}
 							if (sbAssemblySequenceIDs.Length > 0) sbAssemblySequenceIDs.Append(",");
 							sbAssemblySequenceIDs.Append(oAS.AssemblySequenceID);
 							if (sbAddToShipmentIDs.Length > 0) sbAddToShipmentIDs.Append(",");
@@ -323,7 +327,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 								if (sbAddToShipmentIDs.Length > 0) sbAddToShipmentIDs.Append(",");
 								sbAddToShipmentIDs.Append(m_oDefaultShipment.ID);
 								if (sbCurrentShipmentIDs.Length > 0) sbCurrentShipmentIDs.Append(",");
-								sbCurrentShipmentIDs.Append(m_oDefaultShipment.ID);
+								sbCurrentShipmentIDs.Append(oAS.CurrentShipmentID);
 								//  since string fields can hold 4000 characters then take it in chunks of about 4000
 								//  then run the stiore procedures
 								if (sbAssemblySequenceIDs.Length > 4000)
@@ -480,7 +484,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 						{
 							iShipmentID = (int)grdAssemblies.Rows[e.RowIndex].Cells[e.ColIndex].Value;
 						}
-						asAssem.AddToNewShipmentID = iShipmentID.Value;
+						asAssem.AddToNewShipmentID = iShipmentID ?? 0;
 
 						int CurLevel = grdAssemblies.Rows[e.RowIndex].Level;
 						// The grid holds rows in tree order, so every row after the edited one
@@ -493,7 +497,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 							asAssem = grdAssemblies.Rows[i].Tag as AssemblySequence;
 							if (asAssem != null)
 							{
-								asAssem.AddToNewShipmentID = iShipmentID.Value;
+								asAssem.AddToNewShipmentID = iShipmentID ?? 0;
 							}
 						}
 					}
