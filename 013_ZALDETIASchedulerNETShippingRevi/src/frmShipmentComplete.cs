@@ -174,10 +174,12 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 this.backOrderReasonControl1.Top += 27;
                 // Bottom-anchored controls would shift a second time when Height grows. They are
                 // pinned to the top first and moved by hand.
-                this.dgvWO.Anchor = AnchorStyles.Top | AnchorStyles.Left;
+                this.paneldgvsource.Anchor = AnchorStyles.Top | AnchorStyles.Left;
+                this.panel_Container.Anchor = AnchorStyles.Top | AnchorStyles.Left;
                 this.btnOK.Anchor = AnchorStyles.Top | AnchorStyles.Left;
                 this.btnCancel.Anchor = AnchorStyles.Top | AnchorStyles.Left;
-                this.dgvWO.Top += 27;
+                this.paneldgvsource.Top += 27;
+                this.panel_Container.Top += 27;
                 this.btnOK.Top += 27;
                 this.btnCancel.Top += 27;
                 this.Height += 27;
