@@ -1,6 +1,7 @@
 using System;
 using System.Data;
 using System.Drawing;
+using System.Drawing.Imaging;
 using System.IO;
 using System.Net;
 using System.Windows.Forms;
@@ -256,7 +257,12 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                 string localPhotoPath = sfd.FileName;
                                 if (!string.IsNullOrEmpty(localPhotoPath))
                                 {
-                                    tempBitmap.Save(localPhotoPath);
+                                    if (sfd.FilterIndex == 1)
+                                        tempBitmap.Save(localPhotoPath, ImageFormat.Jpeg);
+                                    else if (sfd.FilterIndex == 2)
+                                        tempBitmap.Save(localPhotoPath, ImageFormat.Png);
+                                    else
+                                        tempBitmap.Save(localPhotoPath);
                                 }
                             }
                         }
