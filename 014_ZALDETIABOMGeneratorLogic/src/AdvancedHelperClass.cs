@@ -1801,7 +1801,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             }
             sqlQueryString += ");";
 
-            if ((totalAffected + ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString)) > 0)
+            if ((totalAffected + ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString)) >= 0)
             {
                 returnBool = true;
             }
@@ -1821,7 +1821,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             string sqlQueryString = "INSERT INTO BOM_ShortDescToPartInstruction (sd2pi_ShortDescID, sd2pi_AssemblyID, sd2pi_PartID, sd2pi_InstructionID) VALUES (" + ToSqlId(SourceBaseUnit.ID) + ", " + ToSqlId(SourceAssembly.ID) + ", " + ToSqlId(SourcePart.ID) + ", " + ToSqlId(SourceInstruction.ID) + ");";
             totalAffected += ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString);
 
-            if (totalAffected > 0)
+            if (totalAffected >= 0)
             {
                 returnBool = true;
             }
@@ -1894,7 +1894,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             }
             totalAffected += ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString);
 
-            if (totalAffected > 0)
+            if (totalAffected >= 0)
             {
                 returnBool = true;
             }
@@ -1954,7 +1954,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             }
             totalAffected += ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString);
 
-            if (totalAffected > 0)
+            if (totalAffected >= 0)
             {
                 returnBool = true;
             }
@@ -2014,7 +2014,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             }
             totalAffected += ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString);
 
-            if (totalAffected > 0)
+            if (totalAffected >= 0)
             {
                 returnBool = true;
             }
@@ -2079,7 +2079,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             }
             totalAffected += ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString);
 
-            if (totalAffected > 0)
+            if (totalAffected >= 0)
             {
                 returnBool = true;
             }
@@ -2139,7 +2139,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             }
             totalAffected += ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString);
 
-            if (totalAffected > 0)
+            if (totalAffected >= 0)
             {
                 returnBool = true;
             }
@@ -2285,7 +2285,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             bool retVal = false;
             int totalAffected = -1;
             string sqlQueryString = "DELETE FROM BOM_InstructionToUnitOfMeasure WHERE InstID = " + oUOMList[0].InstructionID.ToString() + ";";
-            if (totalAffected + ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString) > 0)
+            if (totalAffected + ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString) >= 0)
             {
                 retVal = true;
             }
@@ -2335,7 +2335,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             string sqlQueryString = "DELETE FROM BOM_ShortDescToAssembly WHERE sd2asm_ShortDescID = " + ToSqlId(SourceBaseUnit.ID) + " AND sd2asm_AssemblyID = " + ToSqlId(SourceAssembly.ID) + ";";
             totalAffected += ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString);
 
-            if (totalAffected > 0)
+            if (totalAffected >= 0)
             {
                 returnBool = true;
             }
@@ -2354,7 +2354,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             string sqlQueryString = "DELETE FROM BOM_ShortDescToAssemblyInstruction WHERE sd2ai_ShortDescID = " + ToSqlId(SourceBaseUnit.ID) + " AND sd2ai_AssemblyID = " + ToSqlId(SourceAssembly.ID) + " AND sd2ai_InstructionID = " + ToSqlId(SourceInstruction.ID) + ";";
             totalAffected += ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString);
 
-            if (totalAffected > 0)
+            if (totalAffected >= 0)
             {
                 returnBool = true;
             }
@@ -2373,7 +2373,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             string sqlQueryString = "DELETE FROM BOM_ShortDescToAssemblyPart WHERE sd2ap_ShortDescID = " + ToSqlId(SourceBaseUnit.ID) + " AND sd2ap_AssemblyID = " + ToSqlId(SourceAssembly.ID) + " AND sd2ap_PartID = " + ToSqlId(SourcePart.ID) + ";";
             totalAffected += ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString);
 
-            if (totalAffected > 0)
+            if (totalAffected >= 0)
             {
                 returnBool = true;
             }
@@ -2392,7 +2392,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             string sqlQueryString = "DELETE FROM BOM_ShortDescToPartInstruction WHERE sd2pi_ShortDescID = " + ToSqlId(SourceBaseUnit.ID) + " AND sd2pi_AssemblyID = " + ToSqlId(SourceAssembly.ID) + " AND sd2pi_PartID = " + ToSqlId(SourcePart.ID) + " AND sd2pi_InstructionID = " + ToSqlId(SourceInstruction.ID) + ";";
             totalAffected += ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString);
 
-            if (totalAffected > 0)
+            if (totalAffected >= 0)
             {
                 returnBool = true;
             }
@@ -2411,7 +2411,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             string sqlQueryString = "DELETE FROM BOM_AssemblyToRoutingCode WHERE sd2rc_ShortDescID = " + ToSqlId(SourceBaseUnit.ID) + " AND sd2rc_AssemblyID = " + ToSqlId(SourceAssembly.ID) + " AND sd2rc_RoutingCodeID = " + ToSqlId(SourceRoutingCode.ID) + ";";
             totalAffected += ExecuteSQLNonQuery(oSettings.ConnectionString, sqlQueryString);
 
-            if (totalAffected > 0)
+            if (totalAffected >= 0)
             {
                 returnBool = true;
             }
