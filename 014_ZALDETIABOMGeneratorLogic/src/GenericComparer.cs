@@ -47,11 +47,11 @@ namespace ZALDETIA.BOMGenerator.Logic
             // Return the result based which direction we are sorting
             if (sortingOrder == (int)SortOrder.Ascending)
             {
-                return ObjectA.CompareTo(ObjectB);
+                return Comparer.Default.Compare(ObjectA, ObjectB);
             }
             else
             {
-                return ObjectB.CompareTo(ObjectA);
+                return Comparer.Default.Compare(ObjectB, ObjectA);
             }
         }
     }
