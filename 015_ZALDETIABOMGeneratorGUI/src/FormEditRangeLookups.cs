@@ -851,11 +851,18 @@ namespace ZALDETIA.BOMGenerator.GUI
             newTable.BOMLookupType = _currentLookup.BOMLookupType;
             // Replacing _currentLookup with a GroupID of 0 makes SaveRange add a new table instead
             // of updating the source.
+            RuleLookup sourceLookup = _currentLookup;
             _currentLookup = newTable;
 
             tbxRangeName.Text = _currentLookup.Name;
             // Save validates the name and rows again before anything is written.
-            return Save();
+            bool bCopied = Save();
+            if (!bCopied)
+            {
+                _currentLookup = sourceLookup;
+                tbxRangeName.Text = sourceLookup.Name;
+            }
+            return bCopied;
         }
 
         #endregion
