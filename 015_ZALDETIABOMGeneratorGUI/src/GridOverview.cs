@@ -577,12 +577,12 @@ namespace ZALDETIA.BOMGenerator.GUI
                         }
                         else if(iRows > 1)
                         {                            
-                            // Columns 2 to 4 share the same style; columns 0 and 1 are hidden and
-                            // get none.
+                            // Column 2 gets the assembly style and columns 3 and 4 share the
+                            // instruction style; columns 0 and 1 are hidden and get none.
                             switch(iCols)
                             {
                                 case 2:
-                                    oCurrStyle = this.oAssemblyInstructionColumnStyle;
+                                    oCurrStyle = this.oAssemblyColumnStyle;
                                     break;
                                 case 3:
                                     oCurrStyle = this.oAssemblyInstructionColumnStyle;
