@@ -188,8 +188,11 @@ namespace ZALDETIA.BOMGenerator.GUI
                 {
                     // Products with no inherited base units are reported and skipped, so nothing
                     // is added to oTemp for them.
-                    MessageBox.Show("There were no BOM templates found for the " + oPTempAssignment.ShortDescription +
-                        " BOM template so no BOM will display.", this.Text, MessageBoxButtons.OK, MessageBoxIcon.None);
+                    this.Invoke((MethodInvoker)delegate
+                    {
+                        MessageBox.Show("There were no BOM templates found for the " + oPTempAssignment.ShortDescription +
+                            " BOM template so no BOM will display.", this.Text, MessageBoxButtons.OK, MessageBoxIcon.None);
+                    });
                 }
             }
             // Returns the dialog to the overall 3 of 3 step once every product has been handled.
@@ -229,10 +232,11 @@ namespace ZALDETIA.BOMGenerator.GUI
                     // Loading runs on a separate thread so the Load handler returns and the form
                     // can display while data is gathered.
                     tGridLoaded = new Thread(new ThreadStart(t_LoadDataGrid));
+                    tGridLoaded.IsBackground = true;
                     tGridLoaded.Start();
                 }
                 else
-                    this.Dispose();
+                    this.BeginInvoke((MethodInvoker)delegate { this.Close(); });
             }
         }
         #endregion
@@ -253,9 +257,9 @@ namespace ZALDETIA.BOMGenerator.GUI
         /// </summary>
         private void btnCancelRefresh_Click(Object sender, EventArgs e)
         {
-            // Only acts while the loader thread reports Running. Before it starts or after it
+            // Only acts while the loader thread is alive. Before it starts or after it
             // ends, the click does nothing.
-            if (tGridLoaded != null && tGridLoaded.ThreadState == ThreadState.Running)
+            if (tGridLoaded != null && tGridLoaded.IsAlive)
             {
                 tGridLoaded.Abort();
                 frmLoadingDialog.Close();
@@ -272,6 +276,10 @@ namespace ZALDETIA.BOMGenerator.GUI
             if (disposing && components != null)
             {
                 components.Dispose();
+            }
+            if (disposing && tGridLoaded != null && tGridLoaded.IsAlive)
+            {
+                tGridLoaded.Abort();
             }
             base.Dispose(disposing);
         }
