@@ -666,15 +666,17 @@ namespace ZALDETIA.BOMGenerator.GUI
 
         private void dgLookUp_CellPainting(object sender, DataGridViewCellPaintingEventArgs e)
         {
-            StringFormat centeredTxt = new StringFormat();
-            centeredTxt.Alignment = StringAlignment.Center;
-            if (e.ColumnIndex < 0 && e.RowIndex >= 0 && e.RowIndex < this.dgLookUp.Rows.Count)
+            using (StringFormat centeredTxt = new StringFormat())
             {
-                e.PaintBackground(e.ClipBounds, true);
-                // Row headers show a 1-based number, so row index 0 shows "1".
-                e.Graphics.DrawString((e.RowIndex + 1).ToString(), this.Font, Brushes.Black, e.CellBounds,
-                    centeredTxt);
-                e.Handled = true;
+                centeredTxt.Alignment = StringAlignment.Center;
+                if (e.ColumnIndex < 0 && e.RowIndex >= 0 && e.RowIndex < this.dgLookUp.Rows.Count)
+                {
+                    e.PaintBackground(e.ClipBounds, true);
+                    // Row headers show a 1-based number, so row index 0 shows "1".
+                    e.Graphics.DrawString((e.RowIndex + 1).ToString(), this.Font, Brushes.Black, e.CellBounds,
+                        centeredTxt);
+                    e.Handled = true;
+                }
             }
         }
 
