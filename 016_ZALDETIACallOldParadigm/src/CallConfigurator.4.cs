@@ -795,7 +795,10 @@ namespace ZALDETIA.CallOldParadigm
             }
             finally
             {
-                Cleanup(nonAppDomainConfigurator);
+                if (!ConfiguratorCachingEnabled)
+                {
+                    Cleanup(nonAppDomainConfigurator);
+                }
             }
 
             return retVal;
