@@ -170,9 +170,10 @@ namespace ZALDETIA.CallOldParadigm
 				}
 				finally
 				{
-					// This method always cleans up, whether or not caching is enabled, so a cached
-					// configurator is released after this call.
-					Cleanup(c);
+					if (!ConfiguratorCachingEnabled)
+					{
+						Cleanup(c);
+					}
 				}
 			}
 
@@ -852,7 +853,7 @@ namespace ZALDETIA.CallOldParadigm
 			// Uses the instance setting m_bUseLatestPK to choose latest or current pricing data.
 			// The nomenclature PK test is not run and its data is discarded.
 			return UpdatePKToLatest(ref oIM, ref ChangesXML, KeepPrices, KeepCustomerPrices, IgnoreChangedPKData, bIgnoreOtherConfigTypes, overriddenMinorLineNumber, transformationPKInfoList,
-				conformanceRulesToRun, out conformanceRuleResults, false, false, out string serializedNomenclaturePKTestData, m_bUseLatestPK);
+				conformanceRulesToRun, out conformanceRuleResults, forCopy, false, out string serializedNomenclaturePKTestData, m_bUseLatestPK);
 		}
 
 		public bool UpdatePKToCurrent(ref TormeVex.Quotation.clsLineItemMaster oIM, ref string ChangesXML, bool KeepPrices, bool KeepCustomerPrices, bool IgnoreChangedPKData, bool bIgnoreOtherConfigTypes,
@@ -863,7 +864,7 @@ namespace ZALDETIA.CallOldParadigm
 			// Same path as UpdatePKToLatest, but useLatestPK is forced to false, so the line item
 			// is updated against the current pricing data instead of the latest.
 			return UpdatePKToLatest(ref oIM, ref ChangesXML, KeepPrices, KeepCustomerPrices, IgnoreChangedPKData, bIgnoreOtherConfigTypes, overriddenMinorLineNumber, transformationPKInfoList,
-				conformanceRulesToRun, out conformanceRuleResults, false, false, out string serializedNomenclaturePKTestData,false);
+				conformanceRulesToRun, out conformanceRuleResults, forCopy, false, out string serializedNomenclaturePKTestData,false);
 		}
 
 		/// <summary>
