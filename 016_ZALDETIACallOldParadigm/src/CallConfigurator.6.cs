@@ -57,6 +57,7 @@ namespace ZALDETIA.CallOldParadigm
 
 			bool bMinorLevelTest = false;
 			bool bIsDirty = false;
+			bool bAnyPassDirty = false;
 
 
 			// A manufacturer price lock overrides the caller's flags. They are written back into
@@ -209,10 +210,15 @@ namespace ZALDETIA.CallOldParadigm
 							oIM = new clsLineItemMaster();
 							oIM.LoadSerialization(input.SerializedLineItemMaster);
 						}
-						// An empty result leaves the previous value of strChangesXML in place.
+						// On the first pass an empty result leaves the previous value of strChangesXML
+						// in place; on later passes it leaves no messages for this pass.
 						if (!string.IsNullOrEmpty(input.ChangesXML))
 						{
 							strChangesXML = input.ChangesXML;
+						}
+						else if (overallMessagesXDoc != null)
+						{
+							strChangesXML = string.Empty;
 						}
 					}
 					finally
@@ -223,6 +229,7 @@ namespace ZALDETIA.CallOldParadigm
 					}
 					// A dirty update always counts. A clean one counts only when messages exist
 					// and none of them is at Error level.
+					bAnyPassDirty |= bIsDirty;
 					bMinorLevelTest = true;
 					if (oIM != null && !bIsDirty)
 					{
@@ -266,8 +273,8 @@ namespace ZALDETIA.CallOldParadigm
 			mainParams.ChangesXml = overallMessagesXDoc.OuterXml;
 			mainParams.ConformanceRuleResults = conformanceRuleResults;
 			mainParams.LineItemMaster = oIM;
-			// Reflects only the last pass; earlier passes' dirty results are overwritten.
-			return bIsDirty;
+			// True when any pass made updates.
+			return bAnyPassDirty;
 		}
 
 		// create window group out of vanilla layout with specified WSID's scaled to the next highest size and 
