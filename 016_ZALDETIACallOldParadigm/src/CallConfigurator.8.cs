@@ -400,7 +400,7 @@ namespace ZALDETIA.CallOldParadigm
 			var sLIM = mainParams.LineItemMaster;
 			var Return = false;
 			StockUnitHashCodeList HashCodes = null;
-			string ChangesXMLLocal = string.Empty;
+			string ChangesXMLLocal = mainParams.ChangesXml;
 			clsNameValueVisibleList[] OverridePriceModsPerLine = null;
 
 			if (ValidData(sLIM))
