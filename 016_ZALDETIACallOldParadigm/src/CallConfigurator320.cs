@@ -303,6 +303,10 @@ namespace ZALDETIA.CallOldParadigm
 
                     lim.RestoreServiceLines(removedSL);
                 }
+                if (!ConfiguratorCachingEnabled)
+                {
+                    Cleanup(config, domain);
+                }
                 return removedValueAddBranchItemNumbers;
             }
             return null;
@@ -339,6 +343,7 @@ namespace ZALDETIA.CallOldParadigm
                 sActivationXml = lim.GetSerialization();
                 removedValueAddBranchItemNumbers.AddRange(config.RemoveValueAddBranchList(ref sActivationXml));
                 lim.RestoreServiceLines(removedSL);
+                Cleanup(config, domain);
 
                 return removedValueAddBranchItemNumbers;
             }
