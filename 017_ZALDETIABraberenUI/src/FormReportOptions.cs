@@ -116,7 +116,7 @@ namespace ZALDETIA.BraberenUI
 
           //if none of the options are enabled, do not popup form - just set object.
 
-          if (!pnlCheckboxes.Visible && !pnlDimensions.Visible && !pnlDateSelection.Visible)
+          if (!m_bShowOptionCheckboxes && !m_bShowDimensions && !m_bShowDateSelection)
           {
             UpdateReportOptions();
             this.DialogResult = DialogResult.OK;
