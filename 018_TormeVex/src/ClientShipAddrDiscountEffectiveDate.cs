@@ -142,6 +142,17 @@ namespace TormeVex
                 }
             }
 
+            // PresetDiscountID
+            internalNode = rootNode.SelectSingleNode("PresetDiscountID");
+            if (internalNode != null)
+            {
+                node = internalNode.Attributes.GetNamedItem("Value");
+                if (node != null)
+                {
+                    PresetDiscountID = new Guid(node.Value);
+                }
+            }
+
             // StartDate
             internalNode = rootNode.SelectSingleNode("StartDate");
             if (internalNode != null)
