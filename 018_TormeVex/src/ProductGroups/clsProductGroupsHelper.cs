@@ -296,11 +296,10 @@ namespace TormeVex.ProductGroups
 						{
 							if (oPG.ProductGroupType == ProductGroupTypes.Normal)
 							{
-								// Each matching Normal group overwrites the result, so the last
-								// matching group in list order decides; an earlier true can be
-								// replaced by a later false. Groups of any other type never change
-								// the result.
-								blnReturnValue = oPG.IsAvailableForQuote(refDate);
+								// Any matching Normal group that is open for quotes makes the
+								// result true; a later closed group does not replace an earlier
+								// true. Groups of any other type never change the result.
+								blnReturnValue = blnReturnValue || oPG.IsAvailableForQuote(refDate);
 							}
 						}
 					}
