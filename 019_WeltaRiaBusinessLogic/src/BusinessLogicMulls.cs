@@ -391,6 +391,8 @@ namespace WeltaRia.BusinessLogic
 
         public static HandleQuestionChangeResult HandleQuestionChange(ExtensibleMullQuestion question, string answer, int answerInt, bool IgnoreStackingLock, bool showExceptions, MullHelper[] mullHelpers, bool ConvertMeasurementValues, TormeVex.ManufacturerMeasurementTypes BackendMeasurementType, TormeVex.ManufacturerMeasurementTypes DisplayMeasurementType, AnsweredBy answeredBy)
         {
+            bool anyChanged = false;
+            bool anySame = false;
             // Free numeric text is parsed with the question's unit conversion, and with conversion
             // from display units to backend units when enabled. Text that fails to parse is
             // rejected before any joint is touched.
@@ -411,17 +413,19 @@ namespace WeltaRia.BusinessLogic
                                 ExtensibleMullQuestion tmpquestion = mH.Mull.QuestionsForSelectedOption[question.BackendName];
                                 if (tmpquestion != null)
                                 {
-                                    // An exact float match with the current value rejects the
-                                    // whole change. This return exits the loop, so any joints
-                                    // still left in the array are not reached.
+                                    // A joint that already holds exactly this float value is
+                                    // skipped. The change is rejected only when no joint was
+                                    // changed.
                                     if (tmpquestion.CurrentFloatValue == newAnswer)
                                     {
-                                        return HandleQuestionChangeResult.AnswerRejected;
+                                        anySame = true;
+                                        continue;
                                     }
 
                                     try
                                     {
                                         mH.TrackMullQuestionChange(tmpquestion, newAnswer, answeredBy);
+                                        anyChanged = true;
                                     }
                                     catch (Exception ex)
                                     {
@@ -434,7 +438,7 @@ namespace WeltaRia.BusinessLogic
                                 }
                             }
                         }
-                        return HandleQuestionChangeResult.AnswerApplied;
+                        return (anySame && !anyChanged) ? HandleQuestionChangeResult.AnswerRejected : HandleQuestionChangeResult.AnswerApplied;
                     }
                     return HandleQuestionChangeResult.AnswerRejected;
                 }
@@ -452,12 +456,14 @@ namespace WeltaRia.BusinessLogic
                             {
                                 if (tmpquestion.CurrentStringValue == answer)
                                 {
-                                    return HandleQuestionChangeResult.AnswerRejected;
+                                    anySame = true;
+                                    continue;
                                 }
 
                                 try
                                 {
                                     mH.TrackMullQuestionChange(tmpquestion, answer, answeredBy);
+                                    anyChanged = true;
                                 }
                                 catch (Exception ex)
                                 {
@@ -470,7 +476,7 @@ namespace WeltaRia.BusinessLogic
                             }
                         }
                     }
-                    return HandleQuestionChangeResult.AnswerApplied;
+                    return (anySame && !anyChanged) ? HandleQuestionChangeResult.AnswerRejected : HandleQuestionChangeResult.AnswerApplied;
                 }
             }
             else if (question.QuestionType == QuestionTypes.Explicit ||
@@ -497,10 +503,12 @@ namespace WeltaRia.BusinessLogic
                                 {
                                     if (tmpquestion.CurrentAnswer == tmpAnswerType)
                                     {
-                                        return HandleQuestionChangeResult.AnswerRejected;
+                                        anySame = true;
+                                        continue;
                                     }
 
                                     mH.TrackMullQuestionChange(tmpquestion, tmpAnswerType, answeredBy);
+                                    anyChanged = true;
                                 }
                                 catch (Exception ex)
                                 {
@@ -514,7 +522,7 @@ namespace WeltaRia.BusinessLogic
                         }
                     }
                 }
-                return HandleQuestionChangeResult.AnswerApplied;
+                return (anySame && !anyChanged) ? HandleQuestionChangeResult.AnswerRejected : HandleQuestionChangeResult.AnswerApplied;
             }
             // An unknown question type, or a null answer for a free question, falls through to
             // here and is rejected.
