@@ -676,8 +676,10 @@ namespace WeltaRia.Data
             }
 
             // Ordering by DimensionID keeps answers for one dimension together for the cached
-            // lookup. AnswerOrder sets the order in which each dimension's Answers list is filled.
-            cmd += " WHERE L." + LinkingColumn + " = @ObjectID ORDER BY L.DimensionID,A.AnswerOrder";
+            // lookup. AnswerOrder, where the column exists, sets the order in which each
+            // dimension's Answers list is filled.
+            cmd += " WHERE L." + LinkingColumn + " = @ObjectID ORDER BY L.DimensionID";
+            if ((SchemaVersion >= DBSchemaVersions.Schema6) || !Remote) cmd += ",A.AnswerOrder";
 
             using (IDbCommand command = Connection.CreateCommand())
             {
