@@ -392,7 +392,14 @@ namespace WeltaRia.Data
                 // this instance is only used to load QA
                 WindowSetDataWrapper wdw = new WindowSetDataWrapper();
 
-                wdw.LoadBinarySerialization(s, null);
+                try
+                {
+                    wdw.LoadBinarySerialization(s, null);
+                }
+                finally
+                {
+                    s.Dispose();
+                }
 
 
                 windowset.Dimensions = wdw.Dimensions;
@@ -424,6 +431,7 @@ namespace WeltaRia.Data
                 WrappingDataWrapper wdw = new WrappingDataWrapper();
 
                 wdw.LoadBinarySerialization( s, null );
+                s.Dispose();
 
 
                 wrapping.QuestionGroups = wdw.Questions;
@@ -455,6 +463,7 @@ namespace WeltaRia.Data
                 WindowGroupDataWrapper wdw = new WindowGroupDataWrapper();
 
                 wdw.LoadBinarySerialization(s, null);
+                s.Dispose();
 
                 windowGroup.Dimensions = wdw.Dimensions;
             }
@@ -477,7 +486,14 @@ namespace WeltaRia.Data
                 // this instance is only used to load QA
                 WindowDataWrapper wdw = new WindowDataWrapper();
 
-                wdw.LoadBinarySerialization( s, null );
+                try
+                {
+                    wdw.LoadBinarySerialization( s, null );
+                }
+                finally
+                {
+                    s.Dispose();
+                }
 
                 window.Dimensions = wdw.Dimensions;
                 window.QuestionGroups = wdw.Questions;
