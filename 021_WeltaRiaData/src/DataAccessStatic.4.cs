@@ -559,6 +559,7 @@ namespace WeltaRia.Data
                             if (dictInternal.ContainsKey(iMullID) &&
                                 dictQuestions.ContainsKey(iQuestionID) &&
                                 dictAnswers.ContainsKey(iAnswerID) &&
+                                dictMullIDToQuestionIDToQ.ContainsKey(iMullID) &&
                                 dictMullIDToQuestionIDToQ[iMullID].ContainsKey(iQuestionID))
                             {
                                 // add answer to option-question map
