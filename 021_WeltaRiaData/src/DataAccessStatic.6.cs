@@ -207,6 +207,7 @@ namespace WeltaRia.Data
                         if (fileStream != null) {
                             GrilleAppDataWrapper wrapper = new GrilleAppDataWrapper();
                             wrapper.LoadBinarySerialization(fileStream, null);
+                            fileStream.Dispose();
                             Grille.Questions = wrapper.Questions;
                             SetDefaultAnswer(Grille.Questions, Grille.ParadigmPlusAppConfigTyped);
                         }
@@ -398,6 +399,7 @@ namespace WeltaRia.Data
                         if (fileStream != null) {
                             GrillePatternDataWrapper wrapper = new GrillePatternDataWrapper();
                             wrapper.LoadBinarySerialization(fileStream, null);
+                            fileStream.Dispose();
                             Grille.Questions = wrapper.Questions;
                             SetDefaultAnswer(Grille.Questions, Grille.ParadigmPlusAppConfigTyped);
                         }
