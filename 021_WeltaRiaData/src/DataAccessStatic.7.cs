@@ -74,7 +74,7 @@ namespace WeltaRia.Data
                 //the last one should be from the current WS-GP
                 p = cm.CreateParameter();
                 p.ParameterName = "@GPI";
-                p.DbType = DbType.String;
+                p.DbType = DbType.Int32;
                 p.Value = GPI;
                 cm.Parameters.Add(p);
                 GPIString.Append(string.Format("{0}{1}", GPIString.Length > 0 ? "," : "", p.ParameterName));
@@ -375,9 +375,9 @@ namespace WeltaRia.Data
                             if (dr["HelpImage"] != System.DBNull.Value)
                             {
                                 answer.HelpImage = dr["HelpImage"].ToString().Trim();
-                                // HasHelp reflects the last answer that has a non-null HelpImage.
-                                // A later blank image resets it to false.
-                                currentQuestion.HasHelp = !string.IsNullOrEmpty(answer.HelpImage);
+                                // HasHelp is set once any answer has a non-empty HelpImage, and
+                                // later answers do not clear it.
+                                if (!string.IsNullOrEmpty(answer.HelpImage)) currentQuestion.HasHelp = true;
                             }
                             if (dr["HelpDescription"] != System.DBNull.Value)
                             {
@@ -548,6 +548,7 @@ namespace WeltaRia.Data
                     cmd.Parameters.Add(parm);
                     using (var dr = cmd.ExecuteReader())
                     {
+                        nNextGPI = -1;
                         while (dr.Read())
                         {
                             // A null parent ends the chain: -1 stops the do-while. Any
@@ -555,6 +556,11 @@ namespace WeltaRia.Data
                             if (dr["ParentGrillePatternID"] != DBNull.Value)
                             {
                                 nNextGPI = Convert.ToInt32(dr["ParentGrillePatternID"]);
+                                if (nNextGPI == GPI || IDs.Contains(nNextGPI))
+                                {
+                                    nNextGPI = -1;
+                                    break;
+                                }
                                 IDs.Add(nNextGPI);
                             }
                             else
