@@ -349,9 +349,12 @@ namespace WeltaRia.Data
 								if (reader["HelpImage"] != DBNull.Value)
 								{
 									aaAnswer.HelpImage = ((string) reader["HelpImage"]).Trim();
-									// HasHelp follows each non-null HelpImage in row order. The
-									// last answer with a non-null image decides the final value.
-									qqQuestion.HasHelp = !string.IsNullOrEmpty(aaAnswer.HelpImage);
+									// HasHelp is set once any answer has a non-empty HelpImage,
+									// and later answers do not clear it.
+									if (!string.IsNullOrEmpty(aaAnswer.HelpImage))
+									{
+										qqQuestion.HasHelp = true;
+									}
 								}
 								
 								if (reader["HelpDescription"] != DBNull.Value)
