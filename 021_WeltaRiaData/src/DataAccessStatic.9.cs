@@ -367,16 +367,19 @@ namespace WeltaRia.Data
         {
             List<TransformationMapping> mappings = new List<TransformationMapping>();
             // The IDs are joined into an IN list with a trailing comma, which is trimmed
-            // afterwards. For example, [4,7] gives "IN (4,7)". An empty list gives "IN ()", which
-            // SQL Server rejects.
+            // afterwards. For example, [4,7] gives "IN (4,7)". An empty list returns no mappings
+            // without querying.
+            if (SourceWSIDs.Count == 0)
+            {
+                return mappings;
+            }
             string query = "SELECT * FROM TransformWindowSets WHERE SourceWSID in (";
             foreach (int ID in SourceWSIDs)
             {
                 query += ID + ",";
             }
 
-            // This removes the trailing comma left by the loop. When the list is empty the last
-            // character is "(", so nothing is trimmed.
+            // This removes the trailing comma left by the loop.
             if (query[query.Length - 1] == ',')
             {
                 query = query.Substring(0, query.Length - 1);
