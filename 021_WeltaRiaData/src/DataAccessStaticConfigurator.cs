@@ -178,17 +178,17 @@ where r.DoorModelID = @DoorModelID
                 {
                     cmdSeries.CommandText = sSql;
 
-                    IDbDataParameter prm1 = cmdSeries.CreateParameter();
-                    prm1.DbType = DbType.Int32;
-                    prm1.ParameterName = "WSID";
-                    prm1.Value = WSID;
-                    cmdSeries.Parameters.Add(prm1);
-
                     var paramType = cmdSeries.CreateParameter();
                     paramType.DbType = DbType.Int32;
                     paramType.ParameterName = "Type";
                     paramType.Value = (int)DoorSeriesReader.TemplateType.Series; // Type = 1 for series
                     cmdSeries.Parameters.Add(paramType);
+
+                    IDbDataParameter prm1 = cmdSeries.CreateParameter();
+                    prm1.DbType = DbType.Int32;
+                    prm1.ParameterName = "WSID";
+                    prm1.Value = WSID;
+                    cmdSeries.Parameters.Add(prm1);
 
                     using (var SeriesReader = cmdSeries.ExecuteReader())
                     {
@@ -445,9 +445,9 @@ where r.DoorModelID = @DoorModelID
             // This is to help resolve legacy versus new data table format calls
             var output = LookupQAFilteringTable(pplusConn, groupID, schemaVersion, cache, cacheSettings);
 
-            // Column count comes from the first row. Every later row must have at least that many
-            // entries, because the blank and "-" filtering in LookupQAFilteringTable can leave
-            // rows of different lengths.
+            // Column count comes from the first row. A later row with fewer entries gives empty
+            // strings for the missing columns, because the blank and "-" filtering in
+            // LookupQAFilteringTable can leave rows of different lengths.
             if (output.Length > 0)
             {
                 // Convert array of string arrays to a list of string lists, basically transposing from rows to columns
@@ -457,7 +457,7 @@ where r.DoorModelID = @DoorModelID
                     // ToList runs the projection now, while i still holds this pass's value. A
                     // deferred query would read i after the loop has moved on. For example, rows
                     // [a,b,c] and [d,e,f] become [[a,d],[b,e],[c,f]].
-                    legacyOutput.Add(output.Select(qq => qq[i]).ToList());
+                    legacyOutput.Add(output.Select(qq => i < qq.Length ? qq[i] : string.Empty).ToList());
                 }
                 return legacyOutput; 
             }
