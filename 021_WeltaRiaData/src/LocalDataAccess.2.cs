@@ -70,7 +70,7 @@ namespace WeltaRia.Data
                     {
                         if (dr.Read())
                         {
-                            name = (string)dr["DISPNAME"];
+                            name = dr["DISPNAME"].ToString();
                         }
                     }
                 }
