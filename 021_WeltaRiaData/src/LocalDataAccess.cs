@@ -633,8 +633,9 @@ namespace WeltaRia.Data
         /// <returns>The group name, or an empty string.</returns>
         public string GetWindowsetStandardGroupName(Guid GroupID)
         {
-            // This method takes no lock, unlike its neighbours, and uses the shared connection
-            // directly.
+            // Like its neighbours, this method takes the lock before using the shared connection.
+            lock (m_oLocker)
+            {
             string Name = "";
 
             string oCommandString = "select groupname from WindowSetStandardGroup where GroupID = '" + GroupID.ToString() + "'";
@@ -655,6 +656,7 @@ namespace WeltaRia.Data
                 }
             }
             return Name;
+            }
         }
 
         /// <summary>
