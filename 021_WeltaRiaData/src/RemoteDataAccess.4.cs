@@ -755,9 +755,9 @@ namespace WeltaRia.Data
                             cmdChk.CommandText = @"INSERT INTO SG_Database (ID, Entries, SG, Picture) VALUES(@id,@entries,@sg,@pic)";
                             cmdChk.Parameters.AddWithValue("@id", "DATABASE");
                             // The root row is written with the entries and SG serialization of the
-                            // node being added, not of an empty root.
-                            cmdChk.Parameters.AddWithValue("@entries", Zip.ZipData(oNode.GetEntriesSerialization()));
-                            cmdChk.Parameters.AddWithValue("@sg", Zip.ZipData(oNode.GetSGSerialization()));
+                            // new empty root node.
+                            cmdChk.Parameters.AddWithValue("@entries", Zip.ZipData(oParentNode.GetEntriesSerialization()));
+                            cmdChk.Parameters.AddWithValue("@sg", Zip.ZipData(oParentNode.GetSGSerialization()));
                             // The root gets an unzipped empty picture, unlike the zipped pictures
                             // written elsewhere.
                             cmdChk.Parameters.AddWithValue("@pic", new byte[] { });
