@@ -444,8 +444,8 @@ namespace WeltaRia.ZALRAZO
             try
             {
                 // Row labels are matched in order. A row labelled with the layer name switches the
-                // flag on for the rest of that category, and the Part Number and Grain Direction
-                // rows after it are overwritten. This depends on Reload adding each layer header
+                // flag on until the next unindented row, and the Part Number and Grain Direction
+                // rows in between are overwritten. This depends on Reload adding each layer header
                 // before its own rows. Only the first matching category is refreshed. If nothing
                 // matches, nothing changes.
                 foreach(PropCategoryItem oCategory in propControl1.Categories)
@@ -456,6 +456,8 @@ namespace WeltaRia.ZALRAZO
                     {
                         if(oAttribute.Label == LayerName)
                             bRequiredCategory = true;
+                        else if(bRequiredCategory && !oAttribute.Label.StartsWith(" "))
+                            break;
 
                         if(bRequiredCategory && oAttribute.Label.Trim() == "Part Number")
                         {
@@ -513,6 +515,7 @@ namespace WeltaRia.ZALRAZO
 
                     Cursor.Current = Cursors.Default;
                 }
+                ofrm.Dispose();
             }
             UpdateStatus("");
         }
