@@ -141,7 +141,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
                     AnswerPredictionParameters answerPricingParams = null;
                     if (_doPriceDiffs)
                     {
-                        answerPricingParams = new AnswerPredictionParameters() { CurrentAnswerPricing = _currentCustomerPricing, Question = _currentQuestion, TipToTipDimensions = _tipToTipDimensionList, 
+                        answerPricingParams = new AnswerPredictionParameters() { CurrentAnswerPricing = _currentCustomerPricing, Question = breakoutQuestion, TipToTipDimensions = _tipToTipDimensionList, 
                             WindowGroupSnapShot = _windowGroupCloneSnapshot, DataAccess = _clonedDataAccess, DoCustomerPricingDifferences = _doPriceDiffs, SelectedImageIDs = _selectedImageIDs };
                     }
                     // Builds the answer controls for this unit's breakout question. currentControl
