@@ -212,11 +212,11 @@ namespace WeltaRia.DECGraphic.Steps
                                     };
                                     WindowGroup.LibraryObject.GetWindowsetIDForCopyAndMullSingleUnit(args);
                                     // A windowset ID of 0 means there is nothing to copy. The
-                                    // method returns straight away, although the finally block
-                                    // still runs and resets stacking and tracking.
+                                    // switch is left straight away, and the dialog clean-up and
+                                    // the finally block still run and reset stacking and tracking.
                                     if (args.WindowsetIDToUse == 0)
                                     {
-                                        return;
+                                        break;
                                     }
                                     AWindowset copySingleWindowSet = AddFormBusinessLogic.RetrieveChosenWindowsetObject(args.WindowsetIDToUse,
                                         WindowGroup.DataAccess.CurrentBrandID, WindowGroup, false, true);                                    
