@@ -154,6 +154,10 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
                 // Layout is suspended while listings are added and positioned, then applied once
                 // by the ResumeLayout below.
                 this.pnlOffsets.SuspendLayout();
+                foreach (Control oldListing in this.pnlOffsets.Controls.Cast<Control>().ToList())
+                {
+                    oldListing.Dispose();
+                }
                 this.pnlOffsets.Controls.Clear();
 
                 // Get drawing offsets that are assigned to this group and put them in their respective catagory on the UI
@@ -245,6 +249,10 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
                 this.tbxGroupName.Text = string.Empty;
                 this.dgvCases.DataSource = null;
                 this.picImage.Image = null;
+                foreach (Control oldListing in this.pnlOffsets.Controls.Cast<Control>().ToList())
+                {
+                    oldListing.Dispose();
+                }
                 this.pnlOffsets.Controls.Clear();
             }
 
