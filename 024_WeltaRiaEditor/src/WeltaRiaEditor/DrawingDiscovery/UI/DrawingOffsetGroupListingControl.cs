@@ -185,9 +185,11 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
 						tsbSave.Enabled = true;
 					}
 					else {
+						frmSelectGroupType.Dispose();
 						this.AddingGroup = false;                        
 						return;
 					}
+					frmSelectGroupType.Dispose();
 				}
 				else {
 					ADrawingOffsetGroup newGroupCopy = this.CurrentOffsetGroup.DeepClone();
@@ -595,7 +597,7 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
 				if ((this.dgvDrawingOffsetGroups.SelectedCells.Count != 0) && !m_bIgnoreListSelectionChange) {
 					int selectItemId = (int)this.dgvDrawingOffsetGroups.Rows[this.dgvDrawingOffsetGroups.SelectedCells[0].RowIndex].Cells[m_sColumnNameGroupId].Value;
 					// A click on the already-current row does nothing.
-					if (selectItemId != this.CurrentOffsetGroup.ID) {
+					if (this.CurrentOffsetGroup == null || selectItemId != this.CurrentOffsetGroup.ID) {
 						// Kept so a reload run during validation selects the clicked row rather
 						// than the old one.
 						m_oSelectionTargetForReload = this.DataContext.First(obj => obj.ID == selectItemId);
