@@ -410,10 +410,10 @@ namespace ZALDETIA.EDMLCore
 		/// <returns>The deepest child element.</returns>
 		public static XmlElement GetDeepestChild(XmlElement SourceElement)
 		{
-			if (SourceElement.ChildNodes.Count > 0)
+			if ((SourceElement.ChildNodes.Count > 0) && (SourceElement.ChildNodes[0] is XmlElement))
 			{
 				// Only the first child is followed at each level, and it must be an element. A
-				// text or comment node first, as in <a>text</a>, makes the cast throw.
+				// text or comment node first, as in <a>text</a>, ends the descent at this element.
 				return GetDeepestChild((XmlElement) SourceElement.ChildNodes[0]);
 			} // End If
 			else
@@ -1044,8 +1044,14 @@ namespace ZALDETIA.EDMLCore
 			// ends.
 			var oSQLConn = new SqlConnection(CoreSettings.CurrentSystemSettings.ParadigmPlusDatabaseConnectionString);
 			var retVal = new SimpleModel();
-			LoadSimpleModelFromDB(retVal, oSQLConn, ModelID);
-			oSQLConn.Close();
+			try
+			{
+				LoadSimpleModelFromDB(retVal, oSQLConn, ModelID);
+			}
+			finally
+			{
+				oSQLConn.Close();
+			}
 			return retVal;
 		} // End Function LoadSimpleModel
 
