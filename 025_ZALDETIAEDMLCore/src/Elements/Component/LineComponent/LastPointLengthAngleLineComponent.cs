@@ -194,12 +194,11 @@ namespace ZALDETIA.EDMLCore.Elements.Component.LineComponent
         }
 
         /// <summary>
-        /// The base contributes its pre statements here as well, so any base statements appear in
-        /// both the pre and post lists.
+        /// The base contributes its post statements here, ahead of those of the child values.
         /// </summary>
         public override CodeStatementCollection GeneratePostStatements()
         {
-            CodeStatementCollection RetValue = base.GeneratePreStatements();
+            CodeStatementCollection RetValue = base.GeneratePostStatements();
 
             RetValue.AddRange(this.Length.GeneratePostStatements());
             RetValue.AddRange(this.Angle.GeneratePostStatements());
