@@ -223,7 +223,7 @@ namespace ZALDETIA.EDMLCore.Elements.Component.LineComponent
 
         public override CodeStatementCollection GeneratePostStatements()
         {
-            CodeStatementCollection RetValue = base.GeneratePreStatements();
+            CodeStatementCollection RetValue = base.GeneratePostStatements();
 
             RetValue.AddRange(this.StartPoint.GeneratePostStatements());
             RetValue.AddRange(this.EndPoint.GeneratePostStatements());
@@ -360,10 +360,13 @@ namespace ZALDETIA.EDMLCore.Elements.Component.LineComponent
 
             System.Drawing.Color TheColor = (this.Color != null ? System.Drawing.Color.FromArgb(Int32.Parse(this.Color.GetValue())) : System.Drawing.Color.Red);
 
-            SourceGraphics.DrawLine(
-                new Pen(TheColor, 1.0F),
-                this.StartPoint.GenerateDrawingPoint(),
-                this.EndPoint.GenerateDrawingPoint());
+            using (Pen LinePen = new Pen(TheColor, 1.0F))
+            {
+                SourceGraphics.DrawLine(
+                    LinePen,
+                    this.StartPoint.GenerateDrawingPoint(),
+                    this.EndPoint.GenerateDrawingPoint());
+            }
         }
 
         public override bool IsElementValid(ref string ValidationErrorMessage)
