@@ -244,8 +244,8 @@ namespace ZALDETIA.EDMLCore.Elements.Component.LineComponent
 
       // Length and angle are written both as attributes and as child elements, but loading reads
       // only the child elements.
-      TempNode.SetAttribute( "Length", Length.ToString() );
-      TempNode.SetAttribute( "Angle", Angle.ToString() );
+      TempNode.SetAttribute( "Length", Length != null ? Length.ToString() : string.Empty );
+      TempNode.SetAttribute( "Angle", Angle != null ? Angle.ToString() : string.Empty );
 
       if ( StartPoint != null )
       {
