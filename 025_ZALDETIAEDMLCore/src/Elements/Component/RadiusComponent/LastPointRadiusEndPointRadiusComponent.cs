@@ -87,9 +87,9 @@ namespace ZALDETIA.EDMLCore.Elements.Component.RadiusComponent
 				{
 					oEndPoint = value;
 					OnEndPointChanged();
-					// The property name sent here is "EndAngle", so listeners filtering on
-					// "EndPoint" are not told of this change.
-					OnPropertyChanged("EndAngle");
+					// The property name sent here is "EndPoint", so listeners filtering on
+					// "EndPoint" are told of this change.
+					OnPropertyChanged("EndPoint");
 				}
 			}
 		}
