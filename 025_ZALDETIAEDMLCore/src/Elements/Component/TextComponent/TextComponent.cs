@@ -235,9 +235,9 @@ namespace ZALDETIA.EDMLCore.Elements.Component.TextComponent
             //Load my properties
             if (sourceNode.Name == EDMLRootNodeName)
             {
-                // Every child node is cast to XmlElement, so comments or text nodes directly under
-                // this element throw. Unknown element names are ignored.
-                foreach (XmlElement childelement in sourceNode.ChildNodes)
+                // Comments or text nodes directly under this element match no case and are
+                // ignored. Unknown element names are ignored.
+                foreach (XmlNode childelement in sourceNode.ChildNodes)
                     switch (childelement.Name)
                     {
                         case "StartPoint":
@@ -325,9 +325,7 @@ namespace ZALDETIA.EDMLCore.Elements.Component.TextComponent
 
         public override CodeStatementCollection GeneratePostStatements()
         {
-            // Starts from the base pre-statement collection; the base versions of both methods
-            // return a new empty collection, so the result is the same.
-            CodeStatementCollection statement_Collection = base.GeneratePreStatements();
+            CodeStatementCollection statement_Collection = base.GeneratePostStatements();
 
             statement_Collection.AddRange(this.StartPoint.GeneratePostStatements());
             statement_Collection.AddRange(this.Text.GeneratePostStatements());
@@ -423,13 +421,18 @@ namespace ZALDETIA.EDMLCore.Elements.Component.TextComponent
             // Size and angle are parsed with float.Parse in the current culture, matching how
             // GetFromZALDETIAPrime wrote them with ToString. A non-numeric value throws.
             Font font = ph.GetFont("Courier", float.Parse(this.Size.GetValue()), FontStyle.Regular);
-            // The rotation is applied to the caller's Graphics and is not reset, so it stays in
-            // effect for later drawing on the same surface. The value is in degrees, and the start
+            // The rotation is applied to the caller's Graphics and is undone after the text is
+            // drawn. The value is in degrees, and the start
             // point is in rotated coordinates.
+            System.Drawing.Drawing2D.GraphicsState graphicsState = sourceGraphics.Save();
             sourceGraphics.RotateTransform(float.Parse(this.Angle.GetValue()));
             // With no colour set, the text draws in red.
             System.Drawing.Color textColor = this.Color != null ? System.Drawing.Color.FromArgb(Int32.Parse(this.Color.GetValue())) : System.Drawing.Color.Red;
-            sourceGraphics.DrawString(this.Text.GetValue(), font, new Pen(textColor, 1).Brush, this.StartPoint.GenerateDrawingPoint());
+            using (SolidBrush textBrush = new SolidBrush(textColor))
+            {
+                sourceGraphics.DrawString(this.Text.GetValue(), font, textBrush, this.StartPoint.GenerateDrawingPoint());
+            }
+            sourceGraphics.Restore(graphicsState);
         }
         #endregion
 
