@@ -201,9 +201,8 @@ namespace ZALDETIA.EDMLCore.Elements.ConnectionPoint
             AConnectionPoint oSource = (AConnectionPoint)SourceObject;
 
             this.sID = oSource.sID;
-            // Assumes the source point is non-null; a null point would throw here, even though
-            // Point can be set to null.
-            this.oPoint = (TwoDimensionalPoint)oSource.oPoint.DeepClone();
+            // A null source point is kept as null, since Point can be set to null.
+            this.oPoint = (oSource.oPoint != null) ? (TwoDimensionalPoint)oSource.oPoint.DeepClone() : null;
         }
 
         /// <summary>
@@ -239,7 +238,7 @@ namespace ZALDETIA.EDMLCore.Elements.ConnectionPoint
                     }
                 }
 
-                foreach (XmlElement oNode in SourceNode.ChildNodes)
+                foreach (XmlNode oNode in SourceNode.ChildNodes)
                 {
                     switch (oNode.Name)
                     {
