@@ -694,8 +694,11 @@ namespace ZALDETIA.EDMLCore.Elements.Model
                             this.AnchorPoints.Clear();
                             foreach (XmlElement ConnectionPointElement in NodeElement.ChildNodes)
                             {
-                                AnchorConnectionPoint oCP = (AnchorConnectionPoint)AConnectionPoint.GetFromEDML(ConnectionPointElement);
-                                this.AnchorPoints.Add(oCP);
+                                AnchorConnectionPoint oCP = AConnectionPoint.GetFromEDML(ConnectionPointElement) as AnchorConnectionPoint;
+                                if (oCP != null)
+                                {
+                                    this.AnchorPoints.Add(oCP);
+                                }
                             }
                             break;
                         case "ConnectionPoints":
