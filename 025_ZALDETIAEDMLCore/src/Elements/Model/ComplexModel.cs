@@ -749,12 +749,12 @@ namespace ZALDETIA.EDMLCore.Elements.Model
                 }
             }
             // The left-most child is taken as ModelA of the first connection, and the right-most
-            // as ModelA of the last connection. Both are resolved with Matches against the
+            // as ModelB of the last connection. Both are resolved with Matches against the
             // children list, and the last match wins.
             if (ModelConnections.Count > 0)
             {
                 ComplexModelChildModelDetail oStartModel = ModelConnections[0].ModelA;
-                ComplexModelChildModelDetail oEndModel = ModelConnections[ModelConnections.Count - 1].ModelA;
+                ComplexModelChildModelDetail oEndModel = ModelConnections[ModelConnections.Count - 1].ModelB;
                 if (oStartModel != null && oEndModel != null)
                 {
                     ComplexModelChildModelDetail oStartChild = null;
