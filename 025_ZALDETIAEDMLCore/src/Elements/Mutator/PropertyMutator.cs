@@ -47,6 +47,8 @@ namespace ZALDETIA.EDMLCore.Elements.Mutator
 			set
 			{
 				oTargetProperty = value;
+				
+				OnPropertyChanged ("TargetProperty");
 			}
 		}
 
