@@ -124,7 +124,7 @@ namespace ZALDETIA.EDMLCore.Elements.Property
 			{
 				// Each child holds exactly one value or mutator element as its first child; other
 				// child names are ignored.
-				foreach (XmlElement oChildNode in SourceNode.ChildNodes)
+				foreach (XmlNode oChildNode in SourceNode.ChildNodes)
 				{
 					switch (oChildNode.Name)
 					{
