@@ -61,9 +61,19 @@ namespace ZALDETIA.EDMLDesigner.Controls
         #endregion
 
         #region Private Methods
+        private Boolean AutoSortOption, LineStandardOption, LinkedLengthAngleOption, RadiusStandardOption, ImportColorOption, ImportTextOption;
+
         private void BeginLoadDXFComponents(String[] FileNames)
         {
             LoadDXFComponentsDelegate Async = (LoadDXFComponentsDelegate)LoadDXFComponents;
+
+            // The options are read here on the UI thread so that one import uses one set of options.
+            AutoSortOption = cbxAutoSort.Checked;
+            LineStandardOption = radLineStandardImport.Checked;
+            LinkedLengthAngleOption = radLinkedLengthAngleImport.Checked;
+            RadiusStandardOption = radRadiusStandardImport.Checked;
+            ImportColorOption = cbxImportColor.Checked;
+            ImportTextOption = cbxImportText.Checked;
 
             // Runs LoadDXFComponents on a thread-pool thread through the delegate's asynchronous
             // BeginInvoke, which only the .NET Framework supports. The delegate itself is passed
@@ -153,7 +163,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
 
                     // Sorting happens before the conversion loop so that the linked line modes and
                     // the numbered IDs follow the clockwise order rather than the file order.
-                    if (cbxAutoSort.Checked)
+                    if (AutoSortOption)
                         Shape.SortComponentsClockwise();
 
                     Int32 LineCounter = 1;
@@ -171,13 +181,13 @@ namespace ZALDETIA.EDMLDesigner.Controls
                             case ComponentTypes.Line:
                                 {
                                     LineComponent Line = (LineComponent)IC;
-                                    if (radLineStandardImport.Checked)
+                                    if (LineStandardOption)
                                         EDMLObject = new StartPointEndPointLineComponent(
                                             new TwoDimensionalPoint(new StaticValue(Line.StartPoint.X.ToString(), "Double"), 
                                                                     new StaticValue(Line.StartPoint.Y.ToString(), "Double")),
                                             new TwoDimensionalPoint(new StaticValue(Line.EndPoint.X.ToString(), "Double"), 
                                                                     new StaticValue(Line.EndPoint.Y.ToString(), "Double")));
-                                    else if (radLinkedLengthAngleImport.Checked)
+                                    else if (LinkedLengthAngleOption)
                                     {
                                         VectorComponent Chord = new VectorComponent();
                                         Chord.GenerateFromStartPointEndPoint(Line.StartPoint, Line.EndPoint);
@@ -201,7 +211,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
                                     // White is left at the component's default colour. Colours are
                                     // stored as the signed ARGB integer in text, so opaque red is
                                     // stored as "-65536".
-                                    if (cbxImportColor.Checked)
+                                    if (ImportColorOption)
                                         if (!Line.Color.Equals(Color.White))
                                             ((ALineComponent)EDMLObject).Color = new StaticValue(Line.Color.ToArgb().ToString(), "Integer");
 
@@ -214,7 +224,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
                             case ComponentTypes.Radius:
                                 {
                                     RadiusComponent Arc = (RadiusComponent)IC;
-                                    if (radRadiusStandardImport.Checked)
+                                    if (RadiusStandardOption)
                                         EDMLObject = new BrabeRenRadiusStartEndRadiusComponentRadiusComponent(
                                             new TwoDimensionalPoint(new StaticValue(Arc.BrabeRen.X.ToString(), "Double"), 
                                                                     new StaticValue(Arc.BrabeRen.Y.ToString(), "Double")),
@@ -222,7 +232,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
                                             new StaticValue(Arc.StartAngle.ToString(), "Double"), 
                                             new StaticValue(Arc.EndAngle.ToString(), "Double"));
 
-                                    if (cbxImportColor.Checked)
+                                    if (ImportColorOption)
                                         if (!Arc.Color.Equals(Color.White))
                                             ((ARadiusComponent)EDMLObject).Color = new StaticValue(Arc.Color.ToArgb().ToString(), "Integer");
 
@@ -237,7 +247,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
                                     // When text import is off, EDMLObject stays null, the check
                                     // before adding skips it, and TextCounter does not advance, so
                                     // the Text IDs stay consecutive.
-                                    if (cbxImportText.Checked)
+                                    if (ImportTextOption)
                                     {
                                         WeltaRia.PKLibrary.TextComponent Text = (WeltaRia.PKLibrary.TextComponent)IC;
 
@@ -248,7 +258,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
                                                                        new StaticValue(Text.Size.ToString(), "Single"));
                                         EDMLObject.ID = "Text " + TextCounter.ToString();
 
-                                        if (cbxImportColor.Checked)
+                                        if (ImportColorOption)
                                             if (!Text.Color.Equals(Color.White))
                                                 ((ZALDETIA.EDMLCore.Elements.Component.TextComponent.TextComponent)EDMLObject).Color = new StaticValue(Text.Color.ToArgb().ToString(), "Integer");
 
@@ -267,7 +277,7 @@ namespace ZALDETIA.EDMLDesigner.Controls
                                     EDMLObject = new ZALDETIA.EDMLCore.Elements.Component.RegionComponent.RegionComponent(Region.Components, null);
                                     EDMLObject.ID = "Region " + RegionCounter.ToString();
 
-                                    if (cbxImportColor.Checked)
+                                    if (ImportColorOption)
                                         if (!Region.FillColor.Equals(Color.White))
                                             ((ZALDETIA.EDMLCore.Elements.Component.RegionComponent.RegionComponent)EDMLObject).Color = new StaticValue(Region.FillColor.ToArgb().ToString(), "Integer");
 
@@ -303,7 +313,14 @@ namespace ZALDETIA.EDMLDesigner.Controls
             // loading.
             LoadDXFComponentsDelegate Async = (LoadDXFComponentsDelegate)Result.AsyncState;
 
-            RaiseDXFImportedCompleteEvent(Async.EndInvoke(Result));
+            try
+            {
+                RaiseDXFImportedCompleteEvent(Async.EndInvoke(Result));
+            }
+            catch (Exception Ex)
+            {
+                BeginInvoke((MethodInvoker)delegate { MessageBox.Show(this, Ex.Message, "Import Error"); });
+            }
         }
 
 
@@ -453,9 +470,8 @@ namespace ZALDETIA.EDMLDesigner.Controls
         #region ControlEvent Handlers
         private void btnBrowse_Click(object sender, EventArgs e)
         {
-            ofdBrowse.ShowDialog(this);
-
-            tbxDXFPath.Text = String.Join(";", ofdBrowse.FileNames);
+            if (ofdBrowse.ShowDialog(this) == DialogResult.OK)
+                tbxDXFPath.Text = String.Join(";", ofdBrowse.FileNames);
         }
 
         private void btnImport_Click(object sender, EventArgs e)
