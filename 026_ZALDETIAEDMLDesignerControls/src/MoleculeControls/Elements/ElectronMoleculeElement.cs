@@ -44,19 +44,11 @@ namespace ZALDETIA.EDMLDesigner.Controls.MoleculeControls.Elements
 		public ElectronMoleculeElement(AtomMoleculeElement NewParentAtom, string NewName, float NewSize, float NewOrbitalPosition, AtomMoleculeElement NewBondedAtom) : this(NewParentAtom, NewName, NewSize, NewOrbitalPosition)
 		{
 			BondedAtom = NewBondedAtom;
-
-			// BondedAtom's setter already subscribes to this handler, so this adds a second
-			// subscription and the handler runs twice per change.
-			BondedAtom.PropertyChanged += new System.ComponentModel.PropertyChangedEventHandler(oBondedAtom_PropertyChanged);
-
 		}
 
 		public ElectronMoleculeElement(AtomMoleculeElement NewParentAtom, string NewName, float NewSize, float NewOrbitalPosition, LabelElement NewBondedLabel) : this(NewParentAtom, NewName, NewSize, NewOrbitalPosition)
 		{
 			BondedLabel = NewBondedLabel;
-
-			BondedLabel.PropertyChanged += new System.ComponentModel.PropertyChangedEventHandler(oBondedLabel_PropertyChanged);
-
 		}
 
 		public AtomMoleculeElement ParentAtom
