@@ -13,7 +13,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
 		public event EventHandler DetailVisibleStateChanged;
 		
 		/// <summary>
-		/// The panel holds one item control per entry. Only Reset and ItemAdded change the panel.
+		/// The panel holds one item control per entry. Only Reset, ItemAdded and ItemDeleted change the panel.
 		/// </summary>
 		private BindingList<ComplexModelChildModelDetail> oSourceItems = new BindingList<ComplexModelChildModelDetail>();
         private bool bAllowMultiSelect = false;
@@ -191,9 +191,22 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
             switch (e.ListChangedType)
             {
                 case ListChangedType.Reset:
-                    // Reset only empties the panel. Controls are not re-created for entries still
-                    // in the list.
+                    // Reset only empties the panel and disposes its controls. Controls are not
+                    // re-created for entries still in the list.
+                    for (int i = this.pnlControls.Controls.Count - 1; i >= 0; i--)
+                    {
+                        this.pnlControls.Controls[i].Dispose();
+                    }
                     this.pnlControls.Controls.Clear();
+                    break;
+                case ListChangedType.ItemDeleted:
+                    // Panel order is the reverse of SourceItems; the panel still holds the removed
+                    // entry's control, so its count is one more than SourceItems.
+                    ComplexModelChildModelDetailItemControl oOldControl = (ComplexModelChildModelDetailItemControl)this.pnlControls.Controls[this.pnlControls.Controls.Count - 1 - e.NewIndex];
+                    oOldControl.SelectedStateChanged -= new EventHandler(oNewControl_SelectedStateChanged);
+                    oOldControl.DetailVisibleStateChanged -= new EventHandler(oNewControl_DetailVisibleStateChanged);
+                    this.pnlControls.Controls.Remove(oOldControl);
+                    oOldControl.Dispose();
                     break;
                 case ListChangedType.ItemAdded:
                     oNewControl = new ComplexModelChildModelDetailItemControl();
