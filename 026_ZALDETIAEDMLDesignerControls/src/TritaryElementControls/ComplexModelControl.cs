@@ -347,7 +347,9 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
             this.SetLoadingState(true, "Compiling model...");
             // Each compile gets its own output name taken from a new temp file name, for example
             // "tmp1A2B.tmp" becomes "tmp1A2B.dll".
-            string sDLLPath = Path.GetTempFileName().Replace(".tmp", ".dll");
+            string sTempFilePath = Path.GetTempFileName();
+            string sDLLPath = sTempFilePath.Replace(".tmp", ".dll");
+            File.Delete(sTempFilePath);
             CompilerResults oOutputResults = null;
             Dictionary<string, string> oOptions = new Dictionary<string, string>();
 
@@ -851,6 +853,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
                         }
                     }
 
+                    oSelectedDetails[0] = oForm.SourceModelDetail;
                     this.OnSourceModelChanged(true);
 
                     // Reselect all selected items.
@@ -868,7 +871,10 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
         /// </summary>
         private void oComplexModelDetailList_DetailVisibleStateChanged(object sender, EventArgs e)
         {
-            this.UpdateCompliedModelProperties(CompiledModel);
+            if (this.CompiledModel != null)
+            {
+                this.UpdateCompliedModelProperties(CompiledModel);
+            }
         }
 
         private void oComponentRenderer_SelectionChanged(object sender, EventArgs e)
@@ -1033,13 +1039,20 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
         /// <summary>
         /// Runs on the thread that started the worker. On a restart the flag is cleared before
         /// recompiling, so the new run can set it again. The loading panel stays visible across the
-        /// restart and is hidden only when no restart is pending.
+        /// restart and is hidden only when no restart is pending. A run that threw is reported while
+        /// the control is on a form.
         /// </summary>
         private void bwCompileModel_RunWorkerCompleted(object sender, System.ComponentModel.RunWorkerCompletedEventArgs e)
         {
             if (!IsRecompileModelRestartRequired)
             {
                 this.SetLoadingState(false, string.Empty);
+
+                if (e.Error != null && FindForm() != null)
+                {
+                    MessageBox.Show(this, "An error occurred while compiling model:\r\n\r\n" + e.Error.Message,
+                        "Compile Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                }
             }
             else
             {
