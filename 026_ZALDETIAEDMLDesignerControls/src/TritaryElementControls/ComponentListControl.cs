@@ -161,7 +161,14 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
             switch (e.ListChangedType)
             {
                 case ListChangedType.Reset:
+                    ComponentControl[] oOldControls = new ComponentControl[pnlComponentControls.Controls.Count];
+                    pnlComponentControls.Controls.CopyTo(oOldControls, 0);
                     pnlComponentControls.Controls.Clear();
+                    foreach (ComponentControl oOldControl in oOldControls)
+                    {
+                        oOldControl.SelectedStateChanged -= new ComponentControl.SelectedStateChangedHandler(oNewControl_SelectedStateChanged);
+                        oOldControl.Dispose();
+                    }
                     break;
                 case ListChangedType.ItemAdded:
                     oNewControl = new ComponentControl();
