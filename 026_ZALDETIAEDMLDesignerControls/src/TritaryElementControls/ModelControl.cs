@@ -391,10 +391,12 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
         {
             SetLoadingState(true, "Compiling model...");
 
-            // GetTempFileName creates an empty .tmp file, and the compiler writes beside it under
-            // a .dll name. For example, "tmp4A2B.tmp" becomes "tmp4A2B.dll".
-            string sDLLLocation = Path.GetTempFileName().Replace(
+            // GetTempFileName creates an empty .tmp file, deleted once its name is taken, and the
+            // compiler writes under a .dll name. For example, "tmp4A2B.tmp" becomes "tmp4A2B.dll".
+            string sTempFilePath = Path.GetTempFileName();
+            string sDLLLocation = sTempFilePath.Replace(
                 ".tmp", ".dll");
+            File.Delete(sTempFilePath);
             CompilerResults oResults = null;
 
             Dictionary<string, string> oProviderParams = new Dictionary<string, string>();
@@ -454,10 +456,15 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
             string aCurrentDirectory = Directory.GetCurrentDirectory();
             Directory.SetCurrentDirectory(System.Windows.Forms.Application.StartupPath);
 
-            Results = CodeProvider.CompileAssemblyFromSource(SourceCompileParameters,
-                    SourceModel.GenerateStandaloneScript(CodeProvider, ScriptGenerationParameters));
-
-            Directory.SetCurrentDirectory(aCurrentDirectory);
+            try
+            {
+                Results = CodeProvider.CompileAssemblyFromSource(SourceCompileParameters,
+                        SourceModel.GenerateStandaloneScript(CodeProvider, ScriptGenerationParameters));
+            }
+            finally
+            {
+                Directory.SetCurrentDirectory(aCurrentDirectory);
+            }
 
             if (Results.Errors.Count > 0)
             {
@@ -765,9 +772,10 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
             {
                 ComponentSelectionChanging = true;
 
+                lbComponents.ClearSelected();
+                oComponentRenderer.SelectedComponentIDs.Clear();
                 foreach (AComponent l in SelectedComponents)
                 {
-                    SafeClearListBox(lbComponents);
 
                     foreach (AComponent l2 in lbComponents.Items)
                     {
@@ -778,7 +786,6 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
                         }
                     }
 
-                    oComponentRenderer.SelectedComponentIDs.Clear();
                     foreach (IComponent l2 in oComponentRenderer.SourceComponents)
                     {
                         if (l.UniqueID.ToString() == l2.ID)
@@ -820,9 +827,10 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
                 btnEditConnectionPoint.Enabled = SelectedConnectionPoints.Count > 0;
                 btnRemoveConnectionPoint.Enabled = SelectedConnectionPoints.Count > 0;
 
+                oConnectionPointList.ClearSelection();
+                oComponentRenderer.SelectedPointKeys.Clear();
                 foreach (AConnectionPoint p in SelectedConnectionPoints)
                 {
-                    oConnectionPointList.ClearSelection();
 
                     foreach (AConnectionPoint p2 in oConnectionPointList.SourcePoints)
                     {
@@ -832,7 +840,6 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
                         }
                     }
 
-                    oComponentRenderer.SelectedPointKeys.Clear();
                     foreach (KeyValuePair<string, PointF> p2 in oComponentRenderer.SourcePoints)
                     {
                         if (p.ID == p2.Key)
@@ -913,6 +920,8 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
 
         private void btnEditProperty_Click(object sender, EventArgs e)
         {
+            UpdateModelID(false);
+
             EditPropertiesForm oEditPropertiesForm = new EditPropertiesForm();
             oEditPropertiesForm.Icon = this.ParentForm.Icon;
 
@@ -1060,6 +1069,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
             f.NewComponentType = AddComponentControl.NewComponentTypes.
                 StartPointEndPointLine;
 
+            if (CompiledModel != null)
 			foreach (IComponent l in ((AAdvacnedDrawingParametric)CompiledModel).Components)
             {
                 f.RenderComponents.Add(l);
@@ -1082,6 +1092,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
             f.NewComponentType = AddComponentControl.NewComponentTypes.
                 StartPointLengthAngleLine;
 
+            if (CompiledModel != null)
 			foreach (IComponent l in ((AAdvacnedDrawingParametric)CompiledModel).Components)
             {
                 f.RenderComponents.Add(l);
@@ -1108,6 +1119,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
                 f.NewComponentType = AddComponentControl.NewComponentTypes.
                     LastPointLengthAngleLine;
                 
+                if (CompiledModel != null)
                 foreach (IComponent l in ((AAdvacnedDrawingParametric)CompiledModel).Components)
                 {
                     f.RenderComponents.Add(l);
@@ -1174,6 +1186,7 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
             f.NewConnectionPointType = AddConnectionPointControl.NewConnectionPointTypes.
                 AnchorConnectionPoint;
 
+            if (CompiledModel != null)
 			foreach (IComponent l in ((AAdvacnedDrawingParametric)CompiledModel).Components)
             {
                 f.RenderComponents.Add(l);
@@ -1536,7 +1549,8 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
         /// <summary>
         /// Runs on the thread that started the worker. The flag is cleared before restarting, so a
         /// cancel during the new run can set it again. During a restart the loading panel stays
-        /// visible instead of being hidden.
+        /// visible instead of being hidden. A run that threw is reported while the control is on a
+        /// form.
         /// </summary>
         private void bwCompileModel_RunWorkerCompleted(object sender, RunWorkerCompletedEventArgs e)
         {
@@ -1548,6 +1562,12 @@ namespace ZALDETIA.EDMLDesigner.Controls.TritaryElementControls
             else
             {
                 SetLoadingState(false, string.Empty);
+
+                if (e.Error != null && FindForm() != null)
+                {
+                    MessageBox.Show(this, "An error occurred while compiling model:\r\n\r\n" + e.Error.Message,
+                        "Compile Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                }
             }
         }
         #endregion
