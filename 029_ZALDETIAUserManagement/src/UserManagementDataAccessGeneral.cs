@@ -986,6 +986,9 @@ namespace ZALDETIA.UserManagement
 
                 myAdapter.Fill(myDataSet, "Users");
 
+                if (myDataSet.Tables[0].Rows.Count == 0)
+                    return ReturnCodes.ItemNotFound;
+
                 // copy changes to user into the DataRow of existing row.
                 CopyUserToDataRow(updateUser, myDataSet.Tables[0].Rows[0]);
 
@@ -2493,7 +2496,7 @@ namespace ZALDETIA.UserManagement
                 myCompanyAdapter.UpdateBatchSize = 0;
                 //manually build insert command because the paramerters coming from the datatable are 
                 //not saveable to the new stored procedure
-                myCompanyAdapter.InsertCommand = new SqlCommand("dbo.SaveCompanies");
+                myCompanyAdapter.InsertCommand = new SqlCommand("dbo.SaveCompanies", myConnection);
                 myCompanyAdapter.InsertCommand.CommandType = CommandType.StoredProcedure;
                 // No values are read back into the rows after each insert.
                 myCompanyAdapter.InsertCommand.UpdatedRowSource = UpdateRowSource.None;
