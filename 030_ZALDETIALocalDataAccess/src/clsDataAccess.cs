@@ -54,6 +54,7 @@ namespace ZALDETIA.LocalDataAccess
           // running.
           if (string.IsNullOrEmpty(searchParm.SPValueName) || !contactColumns.Contains(searchParm.SPValueName))
           {                                                               
+            CloseDBConnection(localDatabaseConnection);
             throw new ArgumentException("Unknown contact search field: " + searchParm.SPValueName);
           }                                                               
           // The value is encrypted from the raw search text before the wildcard rewrite below, so
@@ -104,6 +105,7 @@ namespace ZALDETIA.LocalDataAccess
             // column must exist too, or the search throws.
             if (!contactColumns.Contains("E" + searchParm.SPValueName))   
             {                                                             
+              CloseDBConnection(localDatabaseConnection);
               throw new ArgumentException("Unknown contact search field: E" + searchParm.SPValueName);
             }                                                             
             string encryptedParamName = "@p" + searchParameters.Count.ToString();
