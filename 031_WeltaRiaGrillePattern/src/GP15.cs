@@ -349,7 +349,8 @@ namespace WeltaRia.GrillePattern
 			TempJI.LightSpeedWidthOffset = Grilleapp.LightSpeedOffsetSide;
 
 			//Default Settings
-			TempJI.EyebrowMultiplier = 1f;
+			if (TempJI.EyebrowMultiplier == 0f)
+				TempJI.EyebrowMultiplier = 1f;
 			TempJI.CustomSpecifyValid = true;
 
 			//Build a Surround Test structure
