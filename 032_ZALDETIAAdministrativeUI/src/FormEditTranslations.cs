@@ -60,6 +60,7 @@ namespace ZALDETIA.AdministrativeUI
         private TranslationTables m_eCurrentTable;
         private clsApplicationObject m_oAppObject;
         private DataSet m_dsResults;
+        private bool m_bSaveFailed;
 
         /// <summary>
         /// Required designer variable.
@@ -452,6 +453,7 @@ namespace ZALDETIA.AdministrativeUI
         /// </summary>
         private void SaveData()
         {
+            m_bSaveFailed = false;
             try
             {
                 // Clone copies the schema only. Its column positions match the grid's, because the
@@ -483,8 +485,9 @@ namespace ZALDETIA.AdministrativeUI
             }
             catch (Exception eException)
             {
-                // Errors are reported here and not rethrown, so callers go on to reload
-                // afterwards.
+                // Errors are reported here and not rethrown; callers check m_bSaveFailed before
+                // reloading.
+                m_bSaveFailed = true;
                 ZALDETIABox.Show(AdministrativeUIresources.Strings.ThereWasAnErrorSavingToTheDatabase + Environment.NewLine + eException.Message, AdministrativeUIresources.Strings.SaveError);
             }
         }
@@ -521,7 +524,10 @@ namespace ZALDETIA.AdministrativeUI
                         case System.Windows.Forms.DialogResult.Yes: //save and load data
                             {
                                 SaveData();
-                                LoadData();
+                                if (!m_bSaveFailed)
+                                    LoadData();
+                                else
+                                    cboTable.SelectedItem = m_eCurrentTable;
                             }
                             break;
                         case System.Windows.Forms.DialogResult.No: //just load data
@@ -559,7 +565,10 @@ namespace ZALDETIA.AdministrativeUI
                         case System.Windows.Forms.DialogResult.Yes: //save and load data
                             {
                                 SaveData();
-                                LoadData();
+                                if (!m_bSaveFailed)
+                                    LoadData();
+                                else
+                                    cboCulture.SelectedItem = m_eCultureInfo;
                             }
                             break;
                         case System.Windows.Forms.DialogResult.No: //just load data
@@ -593,6 +602,8 @@ namespace ZALDETIA.AdministrativeUI
                     case System.Windows.Forms.DialogResult.Yes: //save the data
                         {
                             SaveData();
+                            if (m_bSaveFailed)
+                                this.DialogResult = System.Windows.Forms.DialogResult.None;
                         }
                         break;
                     case System.Windows.Forms.DialogResult.No: //close without saving
@@ -623,6 +634,8 @@ namespace ZALDETIA.AdministrativeUI
 
             //save the data
             SaveData();
+            if (m_bSaveFailed)
+                return;
 
             //reload the data
             LoadData();
@@ -700,14 +713,17 @@ namespace ZALDETIA.AdministrativeUI
         {
             FormTranslationsImportExport frmImport = new FormTranslationsImportExport((List<TranslationTables>)cboTable.DataSource, (List<CultureInfo>)cboCulture.DataSource, true, this.Icon, m_oAppObject);
             frmImport.ShowDialog();
+            frmImport.Dispose();
             // Reloads so imported text shows; unsaved grid edits are replaced without a prompt.
-            LoadData();
+            if (cboCulture.SelectedItem != null && cboTable.SelectedItem != null)
+                LoadData();
         }
 
         private void btnExport_Click(object sender, EventArgs e)
         {
             FormTranslationsImportExport frmExport = new FormTranslationsImportExport((List<TranslationTables>)cboTable.DataSource, (List<CultureInfo>)cboCulture.DataSource, false, this.Icon, m_oAppObject);
             frmExport.ShowDialog();
+            frmExport.Dispose();
         }
 
         // the FormLoad event for this form
