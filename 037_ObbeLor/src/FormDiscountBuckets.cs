@@ -95,7 +95,14 @@ namespace ObbeLor
         {
             if (dgvBucketList.SelectedRows.Count > 0 && dgvBucketList.SelectedRows[0].Tag != null)
             {
-                DiscountBucket oDB = (DiscountBucket) dgvBucketList.SelectedRows[0].Tag;
+                DiscountBucket oSource = (DiscountBucket) dgvBucketList.SelectedRows[0].Tag;
+                DiscountBucket oDB = new DiscountBucket();
+                oDB.DiscountBucketID = oSource.DiscountBucketID;
+                oDB.LowThreshold = oSource.LowThreshold;
+                oDB.HighThreshold = oSource.HighThreshold;
+                oDB.StartDate = oSource.StartDate;
+                oDB.EndDate = oSource.EndDate;
+                oDB.DiscountPercent = oSource.DiscountPercent;
                 oDB.Name = string.Empty;
                 FormEditDiscountBucket feDB = new FormEditDiscountBucket(oDB, m_sConnectionString, Icon);
 
@@ -260,7 +267,7 @@ namespace ObbeLor
                 }
                 else
                 {
-                    LowThreshold = "'" + DB.LowThreshold + "'";
+                    LowThreshold = "'" + DB.LowThreshold.ToString(CultureInfo.InvariantCulture) + "'";
                 }
 
                 string HighThreshold = string.Empty;
@@ -270,7 +277,7 @@ namespace ObbeLor
                 }
                 else
                 {
-                    HighThreshold = "'" + DB.HighThreshold + "'";
+                    HighThreshold = "'" + DB.HighThreshold.ToString(CultureInfo.InvariantCulture) + "'";
                 }
 
                 string StartDate = string.Empty;
@@ -299,7 +306,7 @@ namespace ObbeLor
                 query += "(DiscountBucketID, DiscountID, Name, LowThreshold, HighThreshold, DiscountPercent, StartDate, EndDate";
                 // The new ID is fetched while this text is built, on a separate connection, before
                 // the insert opens its own.
-                query += ") VALUES ('" + GetNextBucketID().ToString() + "', @DiscountID,@Name, " + LowThreshold + ", " + HighThreshold + ", '" + DB.DiscountPercent.ToString() + "', " + StartDate + ", " + EndDate + ")";
+                query += ") VALUES ('" + GetNextBucketID().ToString() + "', @DiscountID,@Name, " + LowThreshold + ", " + HighThreshold + ", '" + DB.DiscountPercent.ToString(CultureInfo.InvariantCulture) + "', " + StartDate + ", " + EndDate + ")";
 
                 using (SqlConnection conn = new SqlConnection(m_sConnectionString))
                 {
@@ -368,7 +375,7 @@ namespace ObbeLor
                 }
                 else
                 {
-                    LowThreshold = "'" + DB.LowThreshold + "'";
+                    LowThreshold = "'" + DB.LowThreshold.ToString(CultureInfo.InvariantCulture) + "'";
                 }
 
                 string HighThreshold = string.Empty;
@@ -378,7 +385,7 @@ namespace ObbeLor
                 }
                 else
                 {
-                    HighThreshold = "'" + DB.HighThreshold + "'";
+                    HighThreshold = "'" + DB.HighThreshold.ToString(CultureInfo.InvariantCulture) + "'";
                 }
 
                 string StartDate = string.Empty;
@@ -407,7 +414,7 @@ namespace ObbeLor
                 query += ", HighThreshold = " + HighThreshold;
                 query += ", StartDate = " + StartDate;
                 query += ", EndDate = " + EndDate;
-                query += ", DiscountPercent = '" + DB.DiscountPercent.ToString() + "'";
+                query += ", DiscountPercent = '" + DB.DiscountPercent.ToString(CultureInfo.InvariantCulture) + "'";
                 query += " WHERE discountbucketid = '" + DB.DiscountBucketID.ToString() + "'";
 
                 using (SqlConnection conn = new SqlConnection(m_sConnectionString))
