@@ -193,7 +193,7 @@ namespace ObbeLor
                     }
                 }
 
-                sDiscountName = row["DiscountName"].ToString();
+                sDiscountName = row["DiscountName"].ToString().Replace(",", ".");
                 sStartDate = string.Empty;
                 sEndDate = string.Empty;
                 sValue = string.Empty;
