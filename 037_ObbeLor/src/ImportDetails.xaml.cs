@@ -496,7 +496,7 @@ namespace ObbeLor
                         if (oLastRecord.ClientID == oDiscount.ClientID && oLastRecord.DiscountID == oDiscount.DiscountID)
                         {
                             //Only update the range when the clientid and discountid are the same
-                            if (oDiscount.StartDate <= oLastRecord.EndDate)
+                            if (oLastRecord.EndDate == DateTime.MinValue || oDiscount.StartDate <= oLastRecord.EndDate)
                             {
                                 //Need to update end date
                                 oLastRecord.IsEndDateUpdateByCode = true;
@@ -546,7 +546,7 @@ namespace ObbeLor
                             UserID = this.m_gUserID,
                             ClientID = oDiscount.ClientID,
                             DiscountID = oDiscount.DiscountID,
-                            Description = string.Format("Record Added, {0}: {1} - {2}", value, oDiscount.StartDate.ToString(m_sDateFormat), oDiscount.EndDate == DateTime.MaxValue ? "" : oDiscount.EndDate.ToString(m_sDateFormat))
+                            Description = string.Format("Record Added, {0}: {1} - {2}", value, oDiscount.StartDate.ToString(m_sDateFormat), oDiscount.EndDate == DateTime.MinValue ? "" : oDiscount.EndDate.ToString(m_sDateFormat))
                         };
                         listToInsertAuditLog.Add(oRecord);
                     }
@@ -618,7 +618,7 @@ namespace ObbeLor
                         {
                             string sSet = string.Join(",", listSet);
 
-                            string sql = string.Format("UPDATE ClientDiscountEffectiveDates SET {0} WHERE ClientID='{1}' AND DiscountID='{2}' AND StartDate='{3}'; ", sSet, oDiscount.ClientID, oDiscount.DiscountID, oDiscount.StartDate);
+                            string sql = string.Format("UPDATE ClientDiscountEffectiveDates SET {0} WHERE ClientID='{1}' AND DiscountID='{2}' AND StartDate='{3}'; ", sSet, oDiscount.ClientID, oDiscount.DiscountID, oDiscount.StartDate.ToString(m_sDateFormat));
                             if (oDiscount.RowIndex < 1)
                             {
                                 listSqlUpdateEndDate.Add(sql);
