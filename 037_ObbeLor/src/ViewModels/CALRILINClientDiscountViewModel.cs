@@ -74,8 +74,8 @@ namespace ObbeLor.ViewModels
 		/// <param name="e">Event arguments object containing new data for the event.</param>
 		private void ClientDiscountChange(object sender, ClientDiscountChangedEventArgs e)
 		{
-			// Any failure to load the detail is swallowed; the message is captured but not shown,
-			// so the previous detail stays on screen.
+			// A failure to load the detail is shown to the user, and the detail still on
+			// screen is disabled until another discount loads.
 			try
 			{
 				// Change the data displayed in the discount detail view by loading
@@ -85,6 +85,8 @@ namespace ObbeLor.ViewModels
 			catch (System.Exception ex)
 			{
 				string sMsg = ex.Message;
+				this.DiscountDetailVM.DiscountDetailEnabled = false;
+				MessageBox.Show(sMsg);
 			}
 		}
 
