@@ -505,8 +505,8 @@ namespace ObbeLor.ViewModels
                             {
                                 // Dates in the original but absent from the current list were
                                 // removed by the user. Each is backed up after the main save.
-                                // Contains uses the equality of ClientDiscountEffectiveDate.
-                                if (!CurrentClientDiscount.EffectiveDates.Contains(item))
+                                // The original holds copies, so dates are matched by start date.
+                                if (!CurrentClientDiscount.EffectiveDates.Any(d => d.StartDate == item.StartDate))
                                 {
                                     GarbeLia.CustomRemoteDataAccess.BackupClientDiscountEffectiveDate(item, m_originalClientDiscount, m_sConnectionString);
                                 }
@@ -543,7 +543,7 @@ namespace ObbeLor.ViewModels
                             // Process the deletions last.
                             foreach (ClientDiscountEffectiveDate item in m_originalClientDiscount.EffectiveDates)
                             {
-                                if (!CurrentClientDiscount.EffectiveDates.Contains(item))
+                                if (!CurrentClientDiscount.EffectiveDates.Any(d => d.StartDate == item.StartDate))
                                 {
                                     GarbeLia.CustomRemoteDataAccess.BackupClientDiscountEffectiveDate(item, m_originalClientDiscount, m_sConnectionString);
                                 }
@@ -551,10 +551,12 @@ namespace ObbeLor.ViewModels
 
                             //now log each deleted effective date to the audit log
                             List<DiscountEditorAuditLog> logs = new List<DiscountEditorAuditLog>();
-                            // This writes one Deleted entry for every date in the original
-                            // snapshot. It is not limited to the ones removed above.
+                            // This writes one Deleted entry for each date in the original
+                            // snapshot that was removed above.
                             foreach (ClientDiscountEffectiveDate item in m_originalClientDiscount.EffectiveDates)
                             {
+                                if (CurrentClientDiscount.EffectiveDates.Any(d => d.StartDate == item.StartDate))
+                                    continue;
                                 DiscountEditorAuditLog log = new DiscountEditorAuditLog()
                                 {
                                     Action = AuditLogStatus.Delete,
