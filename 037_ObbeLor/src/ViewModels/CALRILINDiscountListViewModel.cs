@@ -14,8 +14,8 @@ namespace ObbeLor.ViewModels
 {
   /// <summary>
   /// Screen model for one client's discounts. Nothing can be searched until LoadDiscountsForClient
-  /// has set a non-empty client, because DoSearch clears the wrapper collection that is only
-  /// created there.
+  /// has set a non-empty client; until then DoSearch returns at once, because the wrapper
+  /// collection is only created there.
   /// </summary>
   public class CALRILINDiscountListViewModel : BaseViewModel
   {
@@ -501,6 +501,10 @@ namespace ObbeLor.ViewModels
 
     private void DoSearch()
     {
+      if (this.m_oSelectableDiscountSource == null)
+      {
+        return;
+      }
       m_oSearchParam.ClientID = m_gClientID;
       this.m_oSelectableDiscountSource.Clear();
       // When m_bBlankDiscountList is set, the list is cleared and stays empty.
@@ -527,10 +531,11 @@ namespace ObbeLor.ViewModels
     {
       m_oSearchParam.ClientID = m_gClientID;
       this.m_oSelectableDiscountSource.Clear();
+      var previousCompany = SearchParam.Company;
       foreach (var company in m_lCompany)
       {
-        // This writes each company into SearchParam, and the last company stays there after the
-        // loop ends.
+        // This writes each company into SearchParam, and the earlier company is put back after
+        // the loop ends.
         SearchParam.Company = company;
         var list = CustomRemoteDataAccess.GetClientDiscountsForSearch(m_oSearchParam, this.m_sConnectionString);
 
@@ -545,6 +550,7 @@ namespace ObbeLor.ViewModels
         m_clientDiscounts = CollectionViewSource.GetDefaultView(m_oSelectableDiscountSource);
         OnPropertyChanged("ClientDiscounts");
       }
+      SearchParam.Company = previousCompany;
     }
 
     //t> TFS#3952
