@@ -179,7 +179,8 @@ namespace ObbeLor.ViewModels
                     OnPropertyChanged("SelectedClient");
 
                     // Notify anyone who's interested that the selected client has changed.
-                    this.OnClientChanged(new ClientChangedEventArgs() {ClientId=m_oSelectedClient.ClientID, ClientName=m_oSelectedClient.ClientName });
+                    if (m_oSelectedClient != null)
+                        this.OnClientChanged(new ClientChangedEventArgs() {ClientId=m_oSelectedClient.ClientID, ClientName=m_oSelectedClient.ClientName });
                 }
             }
         }
