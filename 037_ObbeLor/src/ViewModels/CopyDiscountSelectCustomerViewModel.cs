@@ -86,8 +86,8 @@ namespace ObbeLor.ViewModels
         #region LoadAllCustomersCommand
 
         /// <summary>
-        /// Reloading replaces the available list and clears the selected one, but SelectedClients
-        /// in the shared info is only updated by Add and Remove. The source customer is left out so
+        /// Reloading replaces the available list and clears the selected one, together with
+        /// SelectedClients in the shared info. The source customer is left out so
         /// it cannot be a copy target.
         /// </summary>
         private void LoadAllCustomers()
@@ -107,6 +107,7 @@ namespace ObbeLor.ViewModels
             // collection gets its own view and the old filter would not carry over.
             m_clients = System.Windows.Data.CollectionViewSource.GetDefaultView(m_oCustomerSource);
             m_oSelectedCustomerSource.Clear();
+            this.m_oCopyDiscountsInfo.SelectedClients = m_oSelectedCustomerSource.Select(x => x.Item).ToList();
 
             OnPropertyChanged("AvailableCustomers");
             OnPropertyChanged("SelectedCustomers");
@@ -226,9 +227,10 @@ namespace ObbeLor.ViewModels
                 {
                     m_sSearchText = value;
                     OnPropertyChanged("SearchText");
-                    // AvailableCustomers is null until LoadAllCustomers has run, so typing a
-                    // search before loading throws here.
-                    AvailableCustomers.Refresh();
+                    // AvailableCustomers is null until LoadAllCustomers has run; the search
+                    // is applied by the filter when the list is loaded.
+                    if (AvailableCustomers != null)
+                        AvailableCustomers.Refresh();
                 }
             }
         }
