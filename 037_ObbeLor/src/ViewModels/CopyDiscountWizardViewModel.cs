@@ -122,7 +122,7 @@ namespace ObbeLor.ViewModels
         {
             // The copy step needs at least one selected customer. A null list counts the same as
             // an empty one.
-            return CurrentStepIndex > 0 && m_oCopyDiscountInfo.SelectedClients != null && m_oCopyDiscountInfo.SelectedClients.Count > 0;
+            return CurrentStepIndex == 1 && m_oCopyDiscountInfo.SelectedClients != null && m_oCopyDiscountInfo.SelectedClients.Count > 0;
         }
 
         public ICommand CancelCommand { get; set; }
