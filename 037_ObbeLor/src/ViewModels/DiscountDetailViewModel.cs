@@ -124,7 +124,10 @@ namespace ObbeLor.ViewModels
                 {
                     this.IsDefaultPercent = !value;
                 }
-                CurrentClientDiscount.SelectedPresetDiscount = m_allPresetDiscounts[0];
+                if (value)
+                {
+                    CurrentClientDiscount.SelectedPresetDiscount = m_allPresetDiscounts[0];
+                }
                 OnPropertyChanged("CurrentClientDiscount");
             }
         }
@@ -235,6 +238,7 @@ namespace ObbeLor.ViewModels
             CurrentClientDiscount = m_oOriginalClientDiscount;
             m_oOriginalClientDiscount = m_oCurrentClientDiscount.Clone();
             m_oCurrentClientDiscount.PropertyChanged += ClientDiscountDataChanged;
+            IsDefaultPercent = m_oCurrentClientDiscount.SelectedPresetDiscount == null;
             this.IsDirty = false;
         }
 
