@@ -30,7 +30,7 @@ namespace ObbeLor.Views
             // Only header clicks sort; other clicks in the list are ignored.
             GridViewColumnHeader headerClicked = e.OriginalSource as GridViewColumnHeader;
 
-            if (headerClicked == null)
+            if (headerClicked == null || headerClicked.Column == null)
             {
                 return;
             }
