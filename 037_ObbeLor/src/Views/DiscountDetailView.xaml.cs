@@ -22,6 +22,7 @@ namespace ObbeLor.Views
 		public DiscountDetailsView()
 		{
 			this.InitializeComponent();
+			this.Unloaded += (s, e) => { DiscountListView.OnNewDiscount -= NewDiscount; };
 		}
 
 		private void DiscountDetailView_Loaded(object sender, RoutedEventArgs e)
@@ -52,8 +53,9 @@ namespace ObbeLor.Views
 			if (oLsvEffectiveDates != null)
 				oLsvEffectiveDates.KeyDown += lsvEffectiveDates_KeyDown;
 
-			// The handler is attached on every Loaded and never detached, so a view that loads
-			// more than once subscribes more than once.
+			// The handler is detached before it is attached on every Loaded, and detached again
+			// on Unloaded, so a view that loads more than once subscribes only once.
+			DiscountListView.OnNewDiscount -= NewDiscount;
 			DiscountListView.OnNewDiscount += NewDiscount;
 		}
 
@@ -258,7 +260,7 @@ namespace ObbeLor.Views
 			// Dots and percent signs are stripped before the integer parse, so "12.5%" is tested
 			// as 1250; this only checks that the text holds digits and is not a bounds check on
 			// the percentage.
-			if (!Int32.TryParse(txtBoxPercent.Text.Replace(".", "").Replace("%", ""), out oTestInt))
+			if (txtBoxPercent.Text.Count(c => c == '.') > 1 || !Int32.TryParse(txtBoxPercent.Text.Replace(".", "").Replace("%", ""), out oTestInt))
 			{
 				System.Windows.MessageBox.Show("Only whole or decimal numbers are allowed", "Discount Percentage");
 				// Save stays disabled until a later focus loss on the percent box parses cleanly.
