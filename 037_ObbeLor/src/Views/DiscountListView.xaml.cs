@@ -130,9 +130,8 @@ namespace ObbeLor.Views
 		private void comboBoxID2_DropDownOpened(object sender, EventArgs e)
 		{
 			// Captured by the filter below so that only the first company with a blank ID2 is
-			// kept; because it is not reset, the blank entry can disappear the next time the
-			// filter runs.
-			bool bFirstBlank = true;
+			// kept; the same entry is kept each time the filter runs again.
+			object oFirstBlank = null;
 
 			// A new SortDescription is added each time the drop-down opens; all copies name the
 			// same property, so the order shown does not change.
@@ -169,9 +168,9 @@ namespace ObbeLor.Views
 
 						// Keeps a single blank-ID2 entry so an empty ID2 can still be picked, and
 						// all non-blank IDs stay visible.
-						if (bFirstBlank && comp.IntegrationID2.ToString() == "") 
+						if ((oFirstBlank == null || oFirstBlank == comp) && comp.IntegrationID2.ToString() == "") 
 						{
-							bFirstBlank = false;
+							oFirstBlank = comp;
 							return true;
 						}
 
@@ -221,7 +220,7 @@ namespace ObbeLor.Views
             // than a header, such as the padding header; anything else is ignored.
             var headerClicked = e.OriginalSource as GridViewColumnHeader;
             
-            if (headerClicked == null)
+            if (headerClicked == null || headerClicked.Column == null)
                 return;
 
             if (_sortColumn == headerClicked)
@@ -356,6 +355,7 @@ namespace ObbeLor.Views
 			var iVm = (CALRILINDiscountListViewModel)DataContext;
 			// Cleared here and set again below only when a typed term matches no company.
 			iVm.m_bBlankDiscountList = false;
+			iVm.m_lCompany.Clear();
 
 			var textboxCompanyName = cbCompanyName.Template.FindName("PART_EditableTextBox", cbCompanyName) as TextBox;
 			var textboxID = comboBoxID2.Template.FindName("PART_EditableTextBox", comboBoxID2) as TextBox;
@@ -368,14 +368,13 @@ namespace ObbeLor.Views
 				{
 					if(cy.CompanyName.ToString().ToUpper().Contains(textboxCompanyName.Text.ToUpper()))
 					{
-						// Matches are appended to m_lCompany without clearing it first, so results
-						// from earlier searches remain in the list.
+						// Matches are appended to m_lCompany, which was emptied at the start of
+						// this search.
 						iVm.m_lCompany.Add(cy);
 					}
 				}
 
-				// Count covers everything in m_lCompany, so entries left from earlier searches can
-				// stop this from flagging a blank list.
+				// Count covers only the matches of this search.
 				if(iVm.m_lCompany.Count == 0)
 				{
 					iVm.m_bBlankDiscountList = true;
@@ -384,6 +383,7 @@ namespace ObbeLor.Views
 
 			if (!string.IsNullOrEmpty(textboxID.Text) && comboBoxID2.SelectedValue == null)
 			{
+				iVm.m_lCompany.Clear();
 				foreach (Company cy in comboBoxID2.Items)
 				{
 					if (cy.IntegrationID2.ToString().ToUpper().Contains(textboxID.Text.ToUpper()))
