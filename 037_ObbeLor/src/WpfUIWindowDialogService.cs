@@ -15,7 +15,11 @@ namespace ObbeLor
         /// </summary>
         public bool? ShowDialog(string title, object datacontext)
         {
-            var result = new frmWindowDialogShell(datacontext) { Text = title }.ShowDialog();
+            DialogResult result;
+            using (var shell = new frmWindowDialogShell(datacontext) { Text = title })
+            {
+                result = shell.ShowDialog();
+            }
             if (result == DialogResult.Yes)
             {
                 return true;
