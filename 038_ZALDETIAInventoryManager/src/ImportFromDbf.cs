@@ -16,6 +16,7 @@ namespace ZALDETIA.InventoryManager
 		private static string m_sFileName;
 		private static bool m_bCancelled;
 		private static bool m_bUseFENMEROSchema;
+		private static SqlTransaction m_oTransaction;
 		public ImportFromDbf(string SqlConnectionString, bool UseFENMEROSchema) 
 		{
 			m_sConnectionString = SqlConnectionString;
@@ -81,7 +82,8 @@ namespace ZALDETIA.InventoryManager
 			oTStatus.ImportSuccess = bSuccess;
 			// The OK button is only re-enabled after every path, so the dialog cannot be dismissed
 			// normally while work is in progress.
-			oTStatus.OKButton.Enabled = true;
+			if(oTStatus.OKButton.IsHandleCreated)
+				oTStatus.OKButton.BeginInvoke(new MethodInvoker(delegate { oTStatus.OKButton.Enabled = true; }));
 		} // end method StartImport()
 
 		#region Import
@@ -145,6 +147,7 @@ namespace ZALDETIA.InventoryManager
 			oOleDbConn.Open();
 			SqlConnection oSqlConn = new SqlConnection(m_sConnectionString);
 			oSqlConn.Open();
+			m_oTransaction = oSqlConn.BeginTransaction();
             
 			OdbcCommand oCommand;
 			OdbcDataReader oDataReader;
@@ -181,7 +184,7 @@ namespace ZALDETIA.InventoryManager
 				oDataReader = oCommand.ExecuteReader();
 				// get table adapters
 				sSql = "SELECT * FROM ItemMaster WHERE ID = '" + string.Empty + "'";
-				SqlCommand oSqlComm = new SqlCommand(sSql, oSqlConn);
+				SqlCommand oSqlComm = new SqlCommand(sSql, oSqlConn, m_oTransaction);
 				SqlDataAdapter oSqlAdap = new SqlDataAdapter(oSqlComm);
 				SqlCommandBuilder oBuilder = new SqlCommandBuilder(oSqlAdap);
 				oSqlAdap.Fill(oDataSet, "ItemMaster");
@@ -483,12 +486,18 @@ namespace ZALDETIA.InventoryManager
 				// All rows are sent in one Update at the end, so none reach the database until the
 				// whole file has been read.
 				oSqlAdap.Update(oDataSet, "ItemMaster");
+				m_oTransaction.Commit();
 				bReturn = true;
 			} // end try
 			catch(Exception exc) 
 			{
 				oTStatus.Status = "Exception occurred: " + exc.Message;
 				bReturn = false;
+			}
+			finally
+			{
+				oOleDbConn.Close();
+				oSqlConn.Close();
 			}
 			if(m_bCancelled) 
 			{
@@ -510,7 +519,7 @@ namespace ZALDETIA.InventoryManager
 		private static void SaveInventoryItemGroup(IImportThread oTStatus, InventoryItemGroup Group, SqlConnection m_oConn) 
 		{
 			string sSql = "SELECT * FROM InventoryItemGroup WHERE GroupID = @GroupID";
-			SqlCommand oCommand = new SqlCommand(sSql, m_oConn);
+			SqlCommand oCommand = new SqlCommand(sSql, m_oConn, m_oTransaction);
 			oCommand.Parameters.AddWithValue("@GroupID", Group.GroupID.ToString());
 			SqlDataAdapter oAdapter = new SqlDataAdapter(oCommand);
 			SqlCommandBuilder oBuilder = new SqlCommandBuilder(oAdapter);
@@ -549,7 +558,7 @@ namespace ZALDETIA.InventoryManager
 			SqlDataReader oRdr;	// datareader object
 			ArrayList alist = new ArrayList();
 			sSql = "SELECT GroupID FROM InventoryItemGroup WHERE Name = @Name";
-			oComm = new SqlCommand(sSql, m_oConn);
+			oComm = new SqlCommand(sSql, m_oConn, m_oTransaction);
 			oComm.Parameters.AddWithValue("@Name", GroupName ?? "");
 			oRdr = oComm.ExecuteReader();
 			
@@ -586,7 +595,7 @@ namespace ZALDETIA.InventoryManager
 			SqlDataReader oRdr;	// datareader object
 			ArrayList alist = new ArrayList();
 			sSql = "SELECT ID FROM ItemMaster WHERE GroupID = '" + GroupID.ToString() + "'";
-			oComm = new SqlCommand(sSql, m_oConn);
+			oComm = new SqlCommand(sSql, m_oConn, m_oTransaction);
 			oRdr = oComm.ExecuteReader();
 
 			// add all to array to avoid opening two readers
@@ -604,7 +613,7 @@ namespace ZALDETIA.InventoryManager
 			// The group row is deleted only after its items, so items are never left pointing at a
 			// missing group.
 			sSql = "DELETE FROM InventoryItemGroup WHERE GroupID = '" + GroupID.ToString() + "'";
-			oComm = new SqlCommand(sSql, m_oConn);
+			oComm = new SqlCommand(sSql, m_oConn, m_oTransaction);
 			oComm.ExecuteNonQuery();
 		}
 
@@ -622,12 +631,12 @@ namespace ZALDETIA.InventoryManager
 		private static void DeleteItem(IImportThread oTStatus, Guid ItemID, SqlConnection m_oConn)
 		{
 			// Removes the item and then its vendor part links. Both run as separate statements
-			// with no shared transaction.
+			// within the import transaction.
 			string sSql = "DELETE FROM ItemMaster WHERE ID = '" + ItemID.ToString() + "'";
-			SqlCommand oComm = new SqlCommand(sSql, m_oConn);
+			SqlCommand oComm = new SqlCommand(sSql, m_oConn, m_oTransaction);
 			oComm.ExecuteNonQuery();
 			sSql = "DELETE FROM VendorParts WHERE ItemID = '" + ItemID.ToString() + "'";
-			oComm = new SqlCommand(sSql, m_oConn);
+			oComm = new SqlCommand(sSql, m_oConn, m_oTransaction);
 			oComm.ExecuteNonQuery();
 		}
 #endregion
