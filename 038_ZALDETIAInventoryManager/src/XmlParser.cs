@@ -38,6 +38,10 @@ namespace ZALDETIA.InventoryManager
 				Status = StartImportStatus.XmlError;
 				return null;
 			}
+			finally
+			{
+				reader.Close();
+			}
 
 			XmlNode tables = defDoc.SelectSingleNode("/ImportDBFConfig/Tables");
 			oTStatus.UpdateProgressBar();
