@@ -1013,9 +1013,11 @@ namespace WeltaRia
                                 bool.TryParse(att.Value, out m_bCreateLocalUseBulkInsertVisible);
                                 break;
 
-                            // If TryParse fails, the timeout becomes 0 instead of keeping 120.
+                            // If TryParse fails, the earlier timeout (default 120) is kept.
                             case "CreateLocalSqlCommandTimeout":
-                                int.TryParse(att.Value, out m_iCreateLocalSqlCommandTimeout);
+                                int parsedTimeout;
+                                if (int.TryParse(att.Value, out parsedTimeout))
+                                    m_iCreateLocalSqlCommandTimeout = parsedTimeout;
                                 break;
 
                             // Here the value is only assigned when parsing succeeds, so invalid
