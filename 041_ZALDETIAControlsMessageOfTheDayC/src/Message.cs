@@ -62,9 +62,9 @@ namespace ZALDETIA.Controls.MessageOfTheDayControl
 			if (m_oMessage == null)
 				return;
 
-			// Each call creates a new ToolTip that is not added to components, so Dispose does not
-			// release it.
-			toolTip = new ToolTip();
+			// The ToolTip is created once and reused; Dispose releases it.
+			if (toolTip == null)
+				toolTip = new ToolTip();
 			toolTip.SetToolTip(lblMsgTitle, m_oMessage.Title);
 			lblMsgTitle.Text = m_oMessage.Title;
 			lblDatePosted.Text = m_oMessage.LastUpdated.ToString();
@@ -164,6 +164,10 @@ namespace ZALDETIA.Controls.MessageOfTheDayControl
 				if (components != null) 
 				{
 					components.Dispose();
+				}
+				if (toolTip != null)
+				{
+					toolTip.Dispose();
 				}
 			}
 			base.Dispose( disposing );
