@@ -151,8 +151,10 @@ namespace FENMEROConnectivityTests
 
                 // Shown modal with this control as owner, so the calling window waits until it is
                 // closed.
-                FormResolutions frmResolutions = new FormResolutions(m_oICT, lstResolutions);
-                frmResolutions.ShowDialog(this);
+                using (FormResolutions frmResolutions = new FormResolutions(m_oICT, lstResolutions))
+                {
+                    frmResolutions.ShowDialog(this);
+                }
             }
         }
     }
