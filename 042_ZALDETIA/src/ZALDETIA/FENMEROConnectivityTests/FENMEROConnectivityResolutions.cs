@@ -93,9 +93,8 @@ namespace ZALDETIA.FENMEROConnectivityTests
             foreach (System.Data.DataRow dr in
                      oConnXLS.GetOleDbSchemaTable(System.Data.OleDb.OleDbSchemaGuid.Tables, null).Rows)
             {
-                // Matches by substring rather than exact name, so a table name that contains the
-                // sheet name counts as found.
-                if (dr["TABLE_NAME"].ToString().Contains(sXLSSheet))
+                // Matches the exact name, ignoring the quotes the provider may put around it.
+                if (string.Equals(dr["TABLE_NAME"].ToString().Trim('\''), sXLSSheet, StringComparison.OrdinalIgnoreCase))
                 {
                     bExist = true;
                     break;
