@@ -76,6 +76,7 @@ namespace ZALDETIA.FENMEROConnectivityTests
                 string sError;
                 if (!TryGetAppConfigSetting<string>("ApplicationName", ref m_sApplicationName, out sError))
                 {
+                    m_sLogFile = string.Format(m_sLogFile, m_sApplicationName);
                     LogToFile(sError);
                 }
             }
