@@ -223,7 +223,7 @@ namespace ZALDETIA.FENMEROConnectivityTests
                 catch (System.ComponentModel.Win32Exception exception)
                 {
                     // Any other Win32 printing error propagates out of the click handler.
-                    if (exception.NativeErrorCode != 122) // 122 = "Print canceled"
+                    if (exception.NativeErrorCode != 1223) // 1223 = "Print canceled"
                     {
                         throw;
                     }
