@@ -138,7 +138,7 @@ namespace ZALDETIA.FENMEROConnectivityTests
 
             // Every entry in this list has already had Unchecked replaced by a final status in
             // DoWork.
-            foreach (NativeInstalledDLL oDLL in ((List<NativeInstalledDLL>)e.Result))
+            foreach (NativeInstalledDLL oDLL in (e.Error == null ? (List<NativeInstalledDLL>)e.Result : new List<NativeInstalledDLL>()))
             {
                 if (oDLL.Category == DLLCategory.PK)
                 {
@@ -484,9 +484,15 @@ namespace ZALDETIA.FENMEROConnectivityTests
                             AppDomain.CurrentDomain.AppendPrivatePath(sPKDLLDirectory);
                             // Assembly.Load takes an assembly name, not a file name, so the .dll
                             // suffix is removed. For example, "Foo.DLL" becomes "foo".
-                            Assembly.Load(sPKDLLName.ToLower().Replace(".dll", ""));
-                            AppDomain.CurrentDomain.ClearPrivatePath();
-                            AppDomain.CurrentDomain.AppendPrivatePath(sOldPath);
+                            try
+                            {
+                                Assembly.Load(sPKDLLName.ToLower().Replace(".dll", ""));
+                            }
+                            finally
+                            {
+                                AppDomain.CurrentDomain.ClearPrivatePath();
+                                AppDomain.CurrentDomain.AppendPrivatePath(sOldPath);
+                            }
                         }                        
                     }
                 }
