@@ -70,11 +70,17 @@ namespace ZALDETIA.FENMEROConnectivityTests.Tests
                 throw new Exception(sResult);
             }
 
-            // Any failure while authenticating ends the test as UnableToContactWebService. This
-            // includes a missing setting or a failed key exchange.
+            // A refused sign-in ends the test as ValidUsernameFailure. Any other failure while
+            // authenticating, including a missing setting or a failed key exchange, ends it as
+            // UnableToContactWebService.
             try
             {
-                AuthenticateUser(out userID, out sSessionID);
+                if (!AuthenticateUser(out userID, out sSessionID))
+                {
+                    ResultMessage = string.Format(FENMEROConnectivityTestsResources.Strings.ValidateUserFailure, sRemoteServer + sSecureService);
+                    ErrorCode = (int)FENMEROConnectivityTestErrorCodes.ValidUsernameFailure;
+                    return false;
+                }
             }
             catch (Exception ex)
             {
