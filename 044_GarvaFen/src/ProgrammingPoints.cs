@@ -1302,7 +1302,7 @@ namespace GarvaFen
             {
                 DateTime serverTime = launchInfo.AppObject.RemoteDataAccessSQL.GetServerTime();
 
-                TimeSpan tsOffset = TimeZoneInfo.Local.BaseUtcOffset + (serverTime - DateTime.Now);
+                TimeSpan tsOffset = TimeZoneInfo.Local.GetUtcOffset(DateTime.Now) + (serverTime - DateTime.Now);
                 
                 if (tsOffset.TotalSeconds > 0)
                     tsOffset = tsOffset.Add(new TimeSpan(0, 0, 30));
@@ -1453,13 +1453,13 @@ namespace GarvaFen
                         return false;
                     }
 
-                    UnlockLineItemPricing(oSelectedLIM);
-
                     if (CustomRemoteDataAccess.CheckIfChildLineItemIsInProduction(oSelectedLIM.LineItemMasterID, oQuote.QuotationID, oAppObject.AppConfig.SQLServerConnectionString))
                     {
                         MessageBox.Show("This is a buyout line and is already in production. You can not edit this line.");
                         return false;
                     }
+
+                    UnlockLineItemPricing(oSelectedLIM);
                     MessageBox.Show("You are editing a buyout line. After editing this line both this quote and the related buyout quote will be saved.");
                 }
                 else
@@ -1842,7 +1842,7 @@ namespace GarvaFen
             {
                 bool baseExists = false;
 
-                foreach (TormeVex.DiscountInfo oDiscount in discountsList)
+                foreach (TormeVex.DiscountInfo oDiscount in clientCompanyDiscounts)
                 {
                     if (oDiscount.Name == oBaseDiscount.Name)
                     {
@@ -2787,8 +2787,8 @@ namespace GarvaFen
 
         /// <summary>
         /// Among groups with equal line sets, the largest peer set wins. Ties go to whichever
-        /// appears first in baseProductGroups, and the result keeps that order. With no peers at
-        /// all, the lookup by an empty key throws.
+        /// appears first in baseProductGroups, and the result keeps that order. Each group counts
+        /// as its own peer.
         /// </summary>
         private List<string> CalculateBestFitProductGroups(Dictionary<string, HashSet<Guid>> productGroupsToLIMs, List<string> baseProductGroups)
         {
@@ -2797,6 +2797,11 @@ namespace GarvaFen
             // Maps product group to list of peers in its LIM group.
             Dictionary<string, List<string>> baseProductGroupToPeersDict
                 = new Dictionary<string, List<string>>();
+
+            foreach (string key in keys)
+            {
+                baseProductGroupToPeersDict.Add(key, new List<string> { key });
+            }
 
             for (int i = 0; i < keys.Count; ++i)
             {
