@@ -136,12 +136,16 @@ namespace PKTestAutomation
             catch (Exception ex)
             {
                 // The log object may still be null here if creating it threw.
-                log.PostMessage(ex);
+                if (log != null)
+                    log.PostMessage(ex);
+                else
+                    Console.Error.WriteLine(ex);
             }
 
             finally
             {
-                log.PostMessage(Strings.PKAutomationComplete);
+                if (log != null)
+                    log.PostMessage(Strings.PKAutomationComplete);
             }
         }
         #endregion methods
