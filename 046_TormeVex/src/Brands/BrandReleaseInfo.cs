@@ -524,8 +524,8 @@ namespace TormeVex.Brands
             if (!m_dsCachedReleaseInfo.ContainsKey(CPConnectionString))
             {
                 // The DataSet is cached before any query runs. If connecting or a Fill fails, the
-                // partly filled or empty set stays cached, and later calls for the same connection
-                // string do not query again.
+                // cached entry is removed, so a later call for the same connection string queries
+                // again.
                 DataSet ds = new DataSet();
                 // The cache is a static dictionary keyed by the exact connection string text, so
                 // two strings that differ only in spelling are cached separately.
@@ -685,10 +685,10 @@ namespace TormeVex.Brands
                             adapter.Fill(ds, ReleaseType.FullGeneralRelease.ToString());
 
                         }
-                        catch (Exception) { }
+                        catch (Exception) { m_dsCachedReleaseInfo.Remove(CPConnectionString); }
                     }
                 }
-                catch { }
+                catch { m_dsCachedReleaseInfo.Remove(CPConnectionString); }
                 finally
                 {
                     if (oConn != null)
@@ -712,7 +712,12 @@ namespace TormeVex.Brands
             int iPKVersion = 0;
 
             //Get the specific data row for the brand and get it's value for the given release type query
-            DataRow[] dr = m_dsCachedReleaseInfo[CPConnectionString].Tables[rType.ToString()].Select("BrandID = " + this.BrandID);
+            DataSet dsCached;
+            if (!m_dsCachedReleaseInfo.TryGetValue(CPConnectionString, out dsCached) || dsCached.Tables[rType.ToString()] == null)
+            {
+                return iPKVersion;
+            }
+            DataRow[] dr = dsCached.Tables[rType.ToString()].Select("BrandID = " + this.BrandID);
             // At most one row is read, because the loop returns on its first pass. A NULL MAX
             // value becomes "", which parses to 0.
             for (int x = 0; x < dr.Length; x++)
