@@ -27,7 +27,7 @@ namespace ObbeLor.Views
         {
             GridViewColumnHeader headerClicked = e.OriginalSource as GridViewColumnHeader;
 
-            if (headerClicked == null)
+            if (headerClicked == null || headerClicked.Column == null)
             {
                 return;
             }
