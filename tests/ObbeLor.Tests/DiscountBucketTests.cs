@@ -1,6 +1,7 @@
 using System;
 using System.Windows.Forms;
 using ObbeLor;
+using PrineDex;
 using TormeVex;
 using Xunit;
 
@@ -82,6 +83,23 @@ namespace ObbeLor.Tests
                 Assert.NotEqual(DialogResult.OK, form.DialogResult);
                 Assert.Equal("Volume", bucket.Name);
                 Assert.Equal(2.5f, bucket.DiscountPercent);
+            }
+        }
+
+        [Fact]
+        public void CancellingACopyLeavesTheSourceRowsBucketAlone()
+        {
+            DiscountBucket bucket = Bucket();
+            using (FormDiscountBuckets form = new FormDiscountBuckets(new Discount(), string.Empty, null))
+            {
+                form.Show();
+                DataGridView grid = Find<DataGridView>(form, "dgvBucketList");
+                grid.Rows[grid.Rows.Add()].Tag = bucket;
+                grid.Rows[0].Selected = true;
+
+                MessageBoxCloser.Answer(() => Find<Button>(form, "butCopy").PerformClick(), dialog => DialogResult.Cancel);
+
+                Assert.Equal("Volume", bucket.Name);
             }
         }
     }

@@ -28,6 +28,17 @@ namespace TormeVex.Tests
         }
 
         [Fact]
+        public void ClientDiscountEffectiveDate_XmlRoundTripKeepsThePresetDiscount()
+        {
+            var date = new ClientDiscountEffectiveDate(Id1, Id2, 12.5f, Id2, new DateTime(2024, 3, 1), new DateTime(2024, 6, 30, 23, 59, 0), new DateTime(2024, 1, 2));
+
+            var loaded = new ClientDiscountEffectiveDate();
+            loaded.LoadSerialization(date.GetSerialization());
+
+            Assert.Equal(Id2, loaded.PresetDiscountID);
+        }
+
+        [Fact]
         public void DiscountEffectiveDateList_BinaryRoundTripAndVersionCheck()
         {
             var list = new DiscountEffectiveDateList

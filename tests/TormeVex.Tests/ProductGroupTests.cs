@@ -32,8 +32,8 @@ namespace TormeVex.Tests
             Assert.False(clsProductGroupsHelper.AmIVisible(true, new List<clsProductGroup> { closed }, Today, Client, null));
             Assert.False(clsProductGroupsHelper.AmIVisible(true, new List<clsProductGroup> { excludesClient }, Today, Client, null));
             Assert.True(clsProductGroupsHelper.AmIVisible(true, new List<clsProductGroup> { excludesOther }, Today, Client, null));
-            // The last group that affects the client decides.
-            Assert.False(clsProductGroupsHelper.AmIVisible(true, new List<clsProductGroup> { open, closed }, Today, Client, null));
+            // One open group that affects the client is enough, whatever follows it.
+            Assert.True(clsProductGroupsHelper.AmIVisible(true, new List<clsProductGroup> { open, closed }, Today, Client, null));
 
             open.BusinessSegmentsThisAppliesTo.Add("RES");
             Assert.False(clsProductGroupsHelper.AmIVisible(true, new List<clsProductGroup> { open }, Today, Client, "COM"));
