@@ -742,11 +742,11 @@ namespace ZALDETIA.AutoloaderLib
 
 		private void SetupProgressBar(ProgressBar pbr, int nMin, int nMax, int nBigStep)
 		{
-			// Value is reset before the range changes, so each new range starts empty.
-			pbr.Value = 0;
+			// Value is reset to the start of the new range once it is applied, so each new range starts empty.
 			pbr.Step = nBigStep;
 			pbr.Minimum = nMin;
 			pbr.Maximum = nMax;
+			pbr.Value = nMin;
 			// Forces an immediate repaint so progress shows even while the message loop is busy.
 			Update();
 
