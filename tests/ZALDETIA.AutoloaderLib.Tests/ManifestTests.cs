@@ -61,6 +61,26 @@ namespace ZALDETIA.AutoloaderLib.Tests
             Assert.Equal(new AutoloaderLib(m_sRoot).GenerateHashValue(Path.Combine(m_sRoot, "a.txt")), a.GetAttribute("version"));
         }
 
+        /// <summary>
+        /// A files group for a culture that is not installed is passed over whole, and the entry
+        /// right after it is still listed.
+        /// </summary>
+        [Fact]
+        public void GenerateLocalManifest_SkipsAnUninstalledCulturesGroup_KeepingTheEntryAfterIt()
+        {
+            File.WriteAllText(Path.Combine(m_sRoot, "fr.txt"), "french");
+            AutoloaderLib lib = new AutoloaderLib(m_sRoot);
+            // The installed cultures, as CompareAllManifests reads them from the Localizations table.
+            typeof(AutoloaderLib).GetField("m_alLocalizations", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                .SetValue(lib, new System.Collections.Generic.List<string> { "en-US" });
+            string server = ServerManifest("<files culture=\"fr-FR\">" + Entry("\\fr.txt", "x", 6, 1) + "</files>", Entry("\\a.txt", "x", 4, 1));
+
+            XmlDocument manifest = new XmlDocument();
+            manifest.LoadXml(lib.GenerateLocalManifest(m_sRoot, server));
+
+            Assert.Equal("\\a.txt", ((XmlElement)Assert.Single(manifest.SelectNodes("/ZALDETIAManifest/file").Cast<XmlNode>())).GetAttribute("name"));
+        }
+
         [Fact]
         public void CompareIndividualManifest_ListsChangedAndMissingFiles_NotUnchangedOnes()
         {
