@@ -97,6 +97,44 @@ namespace ZALDETIA.SchedulerNET.Tests
         }
 
         [Fact]
+        public void APackingSlipWritesEachLineItemOfAGroupOnce()
+        {
+            Guid groupID = new Guid("3c9e1f70-2a4b-4d8e-b6f1-7e0a5c2d9b14");
+            m_oData.GroupOrders.Columns.Add("LineItemID");
+            m_oData.GroupOrders.Columns.Add("LineNumber");
+            m_oData.GroupOrders.Rows.Add("5003 1of1", groupID.ToString(), "Harbor Homes", 1, "<header />", Guid.NewGuid().ToString(), "1");
+            m_oData.GroupOrders.Rows.Add("5003 1of1", groupID.ToString(), "Harbor Homes", 1, "<header />", Guid.NewGuid().ToString(), "2");
+            m_oData.ScheduleReports.Add(new SchedulerActiveReport { Name = "Packing Slip", ReportType = SchedulerActiveReportTypes.PackingSlip,
+                Definition = "<Report><Section Type=\"Detail\"><TextBox DataField=\"WorkOrderNumber\" /></Section></Report>", RecordSetPattern = "/PackingSlips/PackingSlip/Customers/Customer/WorkOrders/WorkOrder" });
+            Form selection = null;
+            MessageBoxCloser.Answer(() => selection = (Form)m_oWindow.OpenScreen("Shipping/Shipping Reports"), dialog =>
+            {
+                CheckedListBox shipments = Find<CheckedListBox>(dialog, "clbShipments");
+                ((Shipment)shipments.Items[0]).WorkOrderGroups.Add(new WorkOrderGroup { ID = groupID, WorkOrderGroupNumber = "5003", Quantity = 2 });
+                shipments.SetItemChecked(0, true);
+                return DialogResult.OK;
+            });
+            Find<TabControl>(selection, "tcReports").SelectedIndex = 1;
+            Find<ListView>(Find<ShippingReportTypeSelector>(selection, "packingSlipReportSelector"), "lstShipping").Items[0].Checked = true;
+            string data = null;
+            MessageBoxCloser.Answer(() => Find<Button>(selection, "btnViewReport").PerformClick(), dialog =>
+            {
+                if (dialog is ReportViewer)
+                {
+                    data = File.ReadAllText(((SchedulerActiveReport)m_oData.ScheduleReports[0]).DataSourceFileName);
+                    File.Delete(((SchedulerActiveReport)m_oData.ScheduleReports[0]).DataSourceFileName);
+                    ((Button)dialog.CancelButton).PerformClick();
+                    return DialogResult.Cancel;
+                }
+                return DialogResult.OK;
+            });
+            selection.Dispose();
+
+            Assert.Contains("<LineItemNumber>1</LineItemNumber>", data);
+            Assert.Contains("<LineItemNumber>2</LineItemNumber>", data);
+        }
+
+        [Fact]
         public void APackingSlipWhosePrintIsCancelledInTheViewerIsNotMarkedPrinted()
         {
             Guid groupID = new Guid("0b7d5e21-6c4a-4f0e-8d13-5a9e2c7b4f60");

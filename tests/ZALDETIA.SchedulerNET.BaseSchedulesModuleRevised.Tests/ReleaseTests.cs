@@ -114,7 +114,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
 
                 paperwork.Items[2].Checked = true;
 
-                // The label linked to the pick list is toggled; the traveler, linked from it, takes its new state.
+                // The label linked to the pick list, and the traveler linked from it, take its new state.
                 Assert.Equal(new[] { "Unit Label" }, Checked(labels));
                 Assert.Equal(new[] { "Traveler", "Pick List" }, Checked(paperwork));
 
@@ -126,6 +126,21 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
                 ListView machines = Find<ListView>(form, "lvMachines");
                 machines.Items[0].Checked = true;
                 Assert.Equal(new[] { "Select All", "Saw", "Welder" }, Checked(machines));
+            }
+        }
+
+        [Fact]
+        public void TickingAReportLeavesAnAlreadyTickedLinkedMachineAndLabelTicked()
+        {
+            List<LinkToReportListGroup> links = new List<LinkToReportListGroup> { Links(ScheduleLinkType.Machine, 3, 2), Links(ScheduleLinkType.Label, 5, 2) };
+            using (FormRelease form = Dialog(links))
+            {
+                Find<ListView>(form, "lvLabels").Items[1].Checked = true;
+
+                Find<ListView>(form, "lvPaperworks").Items[2].Checked = true;
+
+                Assert.Equal(new[] { "Saw" }, Checked(Find<ListView>(form, "lvMachines")));
+                Assert.Equal(new[] { "Unit Label" }, Checked(Find<ListView>(form, "lvLabels")));
             }
         }
 
@@ -193,6 +208,20 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Tests
 
                 Assert.Equal(new[] { "Saw", "Welder" }, control.GetCheckedItemsMachines().Select(m => m.MachineName));
                 Assert.Equal(new[] { "Pick List" }, control.GetCheckedItemsPaperWorks().Cast<IActiveReport>().Select(r => r.Name));
+            }
+        }
+
+        [Fact]
+        public void OnTheReleaseScreenTickingAReportLeavesAnAlreadyTickedLinkedMachineTicked()
+        {
+            using (ReleaseToWIPControl control = Screen(new List<LinkToReportListGroup> { Links(ScheduleLinkType.Machine, 4, 2) }))
+            {
+                TabControl tabs = Find<TabControl>(control, "tabRelease");
+                ((MachineRelease)tabs.TabPages["tpMachine"].Controls[0]).ListDetail.Items[1].Checked = true;
+
+                ((PaperworkRelease)tabs.TabPages["tpPaperwork"].Controls[0]).ListDetail.Items[1].Checked = true;
+
+                Assert.Equal(new[] { "Welder" }, control.GetCheckedItemsMachines().Select(m => m.MachineName));
             }
         }
     }
