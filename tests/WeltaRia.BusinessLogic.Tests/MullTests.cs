@@ -253,5 +253,23 @@ namespace WeltaRia.BusinessLogic.Tests
             Assert.Equal(HandleQuestionChangeResult.AnswerApplied, BusinessLogicMulls.HandleQuestionChange(depth, "4 1/2", 0, false, true, helpers, false, Inches, Inches, AnsweredBy.User));
             Assert.Equal(4.5f, depth.CurrentFloatValue);
         }
+
+        [Fact]
+        public void AnAnswerOneMullAlreadyHoldsIsStillAppliedToTheOthers()
+        {
+            Mull first = Mull(Size("1", 1f)), second = Mull(Size("1", 1f));
+            foreach (Mull mull in new[] { first, second })
+            {
+                mull.MullOptions = new List<MullOption> { new MullOption { MullID = 7, BackendName = "Clip", Visible = true, MullValueIDs = new List<Guid>() } };
+                mull.Questions = new ExtensibleMullQuestionList { new ExtensibleMullQuestion { BackendName = "Depth", QuestionType = QuestionTypes.FreeNumeric, MullOptionID = 7 } };
+            }
+            WindowGroup group = GroupOf(first, second, out Windowset set);
+            MullHelper[] helpers = BusinessLogicMulls.CreateMullHelpers(new MullList { first, second }, null, group);
+            BusinessLogicMulls.HandleOptionChange(7, null, false, true, helpers, AnsweredBy.User);
+            first.Questions[0].CurrentFloatValue = 4.5f;
+
+            Assert.Equal(HandleQuestionChangeResult.AnswerApplied, BusinessLogicMulls.HandleQuestionChange(first.Questions[0], "4 1/2", 0, false, true, helpers, false, Inches, Inches, AnsweredBy.User));
+            Assert.Equal(4.5f, second.Questions[0].CurrentFloatValue);
+        }
     }
 }

@@ -224,6 +224,10 @@ namespace WeltaRia.ZALRAZO.Tests
 
             common.UpdatePartNumber("Layer 9", "G-1", "0");
             Assert.Equal("G-100", Category("Glass").AttributePropItems[1].Attribute);
+
+            // An earlier layer's update stops at the next layer.
+            common.UpdatePartNumber("Layer 1", "G-5", "15");
+            Assert.Equal(new[] { "G-5", "G-900" }, new[] { rows[1].Attribute, rows[7].Attribute });
         }
 
         [Fact]
