@@ -1008,10 +1008,7 @@ namespace ZALDETIA.SchedulerNET
 					ActiveReport oActiveReport = (ActiveReport)item.Tag;
 					if (CheckOnLinkToReportListGroupList(ScheduleLinkType.COMPONENT_PAPERWORKREPORT, oActiveReport.ID, ItemID))
 					{
-						if (!item.Checked)
-							item.Checked = true;
-						else
-							item.Checked = false;
+						item.Checked = Checked;
 					}
 				}
 			}
@@ -1026,10 +1023,7 @@ namespace ZALDETIA.SchedulerNET
 					TormeVex.Scheduling.Machine oMachine = (TormeVex.Scheduling.Machine)item.Tag;
 					if (CheckOnLinkToReportListGroupList(ScheduleLinkType.COMPONENT_MACHINEREPORT, oMachine.MachineID.ToString(), ItemID))
 					{
-						if (!item.Checked)
-							item.Checked = true;
-						else
-							item.Checked = false;
+						item.Checked = Checked;
 					}
 				}
 			}
@@ -1044,10 +1038,7 @@ namespace ZALDETIA.SchedulerNET
 					ActiveReport oActiveReport = (ActiveReport)item.Tag;
 					if (CheckOnLinkToReportListGroupList(ScheduleLinkType.COMPONENT_LABELREPORT, oActiveReport.ID, ItemID))
 					{
-						if (!item.Checked)
-							item.Checked = true;
-						else
-							item.Checked = false;
+						item.Checked = Checked;
 					}
 				}
 			}
@@ -1062,10 +1053,7 @@ namespace ZALDETIA.SchedulerNET
 					ActiveReport oActiveReport = (ActiveReport)item.Tag;
 					if (CheckOnLinkToReportListGroupList(ScheduleLinkType.COMPONENT_CUTLISTREPORT, oActiveReport.ID, ItemID))
 					{
-						if (!item.Checked)
-							item.Checked = true;
-						else
-							item.Checked = false;
+						item.Checked = Checked;
 					}
 				}
 			}
