@@ -1027,23 +1027,22 @@ namespace ReportingShared
         }
 
         /// <summary>
-        /// Turns a view column name into an element name by escaping markup characters and removing
+        /// Turns a view column name into an element name by removing markup characters,
         /// spaces, parentheses, slashes, commas and "#". For example, "Qty (Box) #" becomes
         /// "QtyBox".
         /// </summary>
         private string EscapeXMLStartElement(string strValue)
         {
-            strValue = strValue.Replace("&", "&amp;");
-            strValue = strValue.Replace("<", "&lt;");
-            strValue = strValue.Replace(">", "&gt;");
-            strValue = strValue.Replace("\"", "&quot;");
-            strValue = strValue.Replace("'", "&apos;");
+            strValue = strValue.Replace("&", "");
+            strValue = strValue.Replace("<", "");
+            strValue = strValue.Replace(">", "");
+            strValue = strValue.Replace("\"", "");
+            strValue = strValue.Replace("'", "");
             strValue = strValue.Replace(" ", ""); //we can't have spaces
             strValue = strValue.Replace("(", ""); //we can't have parentheses
             strValue = strValue.Replace(")", ""); //we can't have parentheses
             strValue = strValue.Replace("/", ""); //we can't have forward slash
-            // Each backslash is doubled rather than removed.
-            strValue = strValue.Replace(@"\", @"\\"); //we can't have backslash
+            strValue = strValue.Replace(@"\", ""); //we can't have backslash
             strValue = strValue.Replace(",", ""); //we can't have commas
             strValue = strValue.Replace("#", ""); //we can't have number symbol
             return strValue;

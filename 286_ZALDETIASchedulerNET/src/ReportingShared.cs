@@ -923,22 +923,22 @@ namespace ZALDETIA.SchedulerNET
 		}
 
 		/// <summary>
-		/// Removes spaces, parentheses, slashes, commas and '#'. Entity-encoding '&amp;', '&lt;'
-		/// and so on inserts '&amp;' and ';', which are not valid in element names, so such names
-		/// still fail. Example: "Qty (Ea)" becomes "QtyEa".
+		/// Removes the characters not allowed in element names ('&amp;', '&lt;', '&gt;', quotes and
+		/// backslashes) and spaces, parentheses, slashes, commas and '#'. Example: "Qty (Ea)" becomes
+		/// "QtyEa".
 		/// </summary>
 		private static string EscapeXMLStartElement(string strValue)
 		{
-			strValue = strValue.Replace("&", "&amp;");
-			strValue = strValue.Replace("<", "&lt;");
-			strValue = strValue.Replace(">", "&gt;");
-			strValue = strValue.Replace("\"", "&quot;");
-			strValue = strValue.Replace("'", "&apos;");
+			strValue = strValue.Replace("&", "");
+			strValue = strValue.Replace("<", "");
+			strValue = strValue.Replace(">", "");
+			strValue = strValue.Replace("\"", "");
+			strValue = strValue.Replace("'", "");
 			strValue = strValue.Replace(" ", "");
 			strValue = strValue.Replace("(", "");
 			strValue = strValue.Replace(")", "");
 			strValue = strValue.Replace("/", "");
-			strValue = strValue.Replace("\\", "\\\\");
+			strValue = strValue.Replace("\\", "");
 			strValue = strValue.Replace(",", "");
 			strValue = strValue.Replace("#", "");
 			return strValue;
