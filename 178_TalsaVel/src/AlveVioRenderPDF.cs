@@ -243,10 +243,8 @@ namespace TalsaVel
                             using (MemoryStream ms = new MemoryStream())
                             {
                                 bitmap.Save(ms, ImageFormat.Png);
-                                // GetBuffer returns the whole internal buffer, which can be longer
-                                // than the written PNG, so the Base64 text may carry trailing zero
-                                // bytes past the image data.
-                                return Convert.ToBase64String(ms.GetBuffer());
+                                // ToArray returns only the written PNG bytes.
+                                return Convert.ToBase64String(ms.ToArray());
                             }
                         }                        
                     }
