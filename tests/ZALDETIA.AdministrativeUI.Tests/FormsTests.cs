@@ -171,6 +171,31 @@ namespace ZALDETIA.AdministrativeUI.Tests
         }
 
         [Fact]
+        public void AFailedSaveKeepsTheEditedTranslations()
+        {
+            using (FormEditTranslations form = new FormEditTranslations(null, App("<a TranslatorCulture=\"fr-FR\" />", new OfflineServer())))
+            {
+                form.Show();
+                DataGridView grid = Find<DataGridView>(form, "dgvTranslation");
+                grid.CurrentCell = grid["DisplayName", 0];
+                grid.BeginEdit(true);
+                grid.EditingControl.Text = "Porte";
+                grid.EndEdit();
+                MessageBoxCloser.Run(() => Find<Button>(form, "btnSave").PerformClick());
+
+                Assert.Equal("Porte", grid["DisplayName", 0].Value);
+            }
+        }
+
+        private class OfflineServer : Server
+        {
+            public override bool SaveTranslationData(string Table, System.Data.DataTable data, System.Collections.Generic.List<string> KeyColumns, System.Collections.Generic.List<string> TranslationColumns, System.Globalization.CultureInfo CultureInfo)
+            {
+                throw new InvalidOperationException("The server is offline.");
+            }
+        }
+
+        [Fact]
         public void ATranslationEditedBackToItsLoadedTextIsNotSaved()
         {
             Server server = new Server();

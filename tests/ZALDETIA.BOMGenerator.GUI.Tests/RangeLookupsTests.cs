@@ -118,5 +118,33 @@ namespace ZALDETIA.BOMGenerator.GUI.Tests
                 Assert.DoesNotContain(dataAccess.Calls, c => c.MethodName == "AddDimAttrPricingGroup" || c.MethodName == "AddRuleLookupTable");
             }
         }
+
+        /// <summary>
+        /// A copy whose save is refused (the table shows no ranges) leaves the source table current, so a later
+        /// edit or delete acts on it and not on the unsaved copy.
+        /// </summary>
+        [Fact]
+        public void ARefusedCopyLeavesTheSourceTableCurrent()
+        {
+            var dataAccess = new EditorMemory.MemoryDataAccess();
+            dataAccess.Answers["GetRuleLookupTableNames"] = new List<NameID> { new NameID { ID = 7, Name = "MullBars" } };
+            var records = new RuleLookupDimRecordList { ParentLookup = new RuleLookup { ID = 7, Name = "MullBars", GroupID = 3, BOMLookupType = BOMRuleLookupTypes.MullWidth } };
+            dataAccess.Answers["GetRuleLookupDimensionRecordList"] = records;
+            dataAccess.Answers["IsRuleLookupNameAvailable"] = true;
+
+            using (var form = new FormEditRangeLookups())
+            {
+                form.Initialize(null, EditorMemory.Editor(dataAccess));
+                form.Show();
+                bool copied = true;
+                var said = MessageBoxCloser.Answer(() => copied = (bool)form.GetType().GetMethod("CopyRange", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, null), f => DialogResult.OK);
+
+                Assert.False(copied);
+                Assert.Equal(2, said.Count);
+                Assert.Equal(3, Field<RuleLookup>(form, "_currentLookup").GroupID);
+                Assert.Equal("MullBars", Field<TextBox>(form, "tbxRangeName").Text);
+                Assert.DoesNotContain(dataAccess.Calls, c => c.MethodName == "AddRuleLookupTable");
+            }
+        }
     }
 }

@@ -66,6 +66,15 @@ namespace ZALDETIA.BraberenUI.Tests
         }
 
         [Fact]
+        public void WithAnEnabledGroupTheDialogWaitsForTheUser()
+        {
+            using (var form = new FormReportOptions(null, null, Options, AppObject()))
+            {
+                Assert.Equal(DialogResult.None, form.DialogResult);
+            }
+        }
+
+        [Fact]
         public void WithNoEnabledOptionTheDialogIsNotNeeded()
         {
             string disabled = "<ReportOptions><Categories><CoverPage ReportOptionEnumeration=\"2\" Enabled=\"false\" Default=\"true\" HeaderName=\"Cover page\" /></Categories></ReportOptions>";
