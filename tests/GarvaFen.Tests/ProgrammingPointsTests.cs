@@ -165,7 +165,7 @@ namespace GarvaFen.Tests
             clsApplicationObject oAppObject = Manufacturer(oServer, string.Empty);
 
             m_oPoints.AfterLaunchBraberen(new AfterLaunchBraberenInfo(oAppObject));
-            Assert.Equal(TimeSpan.FromMinutes(Math.Round((TimeZoneInfo.Local.BaseUtcOffset + new TimeSpan(1, 2, 10)).TotalMinutes)), ProgrammingPoints.ServerTimeZone.BaseUtcOffset);
+            Assert.Equal(TimeSpan.FromMinutes(Math.Round((TimeZoneInfo.Local.GetUtcOffset(DateTime.Now) + new TimeSpan(1, 2, 10)).TotalMinutes)), ProgrammingPoints.ServerTimeZone.BaseUtcOffset);
 
             // A dealer keeps local time.
             oAppObject.User.Manufacturer = false;
@@ -250,6 +250,8 @@ namespace GarvaFen.Tests
             Assert.Equal(new[] { "Doors", "Windows" }, Update(new[] { new[] { "Windows", "Doors" }, new[] { "Doors", "Windows" }, new[] { "Patio" } }));
             // Equal counts over other lines: the groups whose lines are the same as another's.
             Assert.Equal(new[] { "Patio", "Windows" }, Update(new[] { new[] { "Windows", "Patio" }, new[] { "Windows", "Patio", "Doors" }, new[] { "Doors" } }));
+            // Equal counts over lines no other group shares: the first of the base groups.
+            Assert.Equal(new[] { "Doors" }, Update(new[] { new[] { "Windows" }, new[] { "Doors" } }));
         }
 
         [Fact]

@@ -69,11 +69,12 @@ namespace WeltaRia.GrillePattern.CS.Tests
             object joinery = Joinery(pattern, 0);
 
             // An arched unit spaces its spokes by equal arch lengths, with eyebrows at least two bars
-            // high; the bar sits half a bar below the springline.
+            // high and, over a lower rectangle pattern, half as high; the bar sits half a bar below
+            // the springline.
             Assert.Equal("EqualArchLengths", Field(joinery, "SpokeAngleType").ToString());
             Assert.Equal("StandardSpoke", Field(joinery, "SpokeJoinery").ToString());
             Assert.Equal(1.25f, (float)Field(joinery, "MinEyebrowRadiusRise"));
-            Assert.Equal(1f, (float)Field(joinery, "EyebrowMultiplier"));
+            Assert.Equal(0.5f, (float)Field(joinery, "EyebrowMultiplier"));
             Assert.True((bool)Field(joinery, "EllipticalBarValid"));
             Assert.Equal(-0.3125f, (float)Field(joinery, "SpringlineBarOffset"));
             Assert.Equal(6f, (float)Field(joinery, "LowerRectangleMinimumDLOLegHeight"));

@@ -71,6 +71,19 @@ namespace ZALDETIA.ApplicationConfiguration.Tests
         }
 
         [Fact]
+        public void BaseQuoteHeaderConfiguration_PassesOverXmlComments()
+        {
+            BaseQuoteHeaderConfiguration header = new BaseQuoteHeaderConfiguration("<Header><!-- fields -->" +
+                "<PONumber><Visible>true</Visible><Name>PO</Name></PONumber><!-- shipping -->" +
+                "<ShippingTabConfiguration><Entry><Field>City</Field><MaxLength>30</MaxLength></Entry><!-- more later --></ShippingTabConfiguration></Header>");
+
+            Assert.Equal(1, header.ConfigValues["PONumber"].Order);
+            Assert.Single(header.ConfigValues);
+            Assert.Equal(30, header.ShippingFieldLength["City"]);
+            Assert.Single(header.ShippingFieldLength);
+        }
+
+        [Fact]
         public void BaseQuoteHeaderField_WithoutVisible_Throws()
         {
             Exception ex = Assert.Throws<Exception>(() => new BaseQuoteHeaderConfiguration("<Header><PONumber><Name>PO</Name></PONumber></Header>"));
