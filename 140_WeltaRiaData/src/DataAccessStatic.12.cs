@@ -525,7 +525,7 @@ namespace WeltaRia.Data
 
             string sql = "SELECT L.DimensionID,A.AnswerID,A.DisplayName,A.FloatValue";
             // Local databases always have AnswerOrder, while remote ones only have it from Schema6
-            // on. The ORDER BY still names A.AnswerOrder regardless of this check.
+            // on. The ORDER BY names A.AnswerOrder only under the same check.
             if (SchemaVersion >= DBSchemaVersions.Schema6 || !Remote)
                 sql += ",A.AnswerOrder";
             sql += ",A.Visible,A.BackendName";
@@ -562,7 +562,9 @@ namespace WeltaRia.Data
             }
             // Rows come ordered by dimension, so the current dimension only has to be looked up
             // again when the DimensionID changes.
-            sql += " WHERE L." + WhereColumn + " = @ObjectID ORDER BY L.DimensionID,A.AnswerOrder";
+            sql += " WHERE L." + WhereColumn + " = @ObjectID ORDER BY L.DimensionID";
+            if (SchemaVersion >= DBSchemaVersions.Schema6 || !Remote)
+                sql += ",A.AnswerOrder";
 
             using (IDbCommand cmd = Connection.CreateCommand())
             {

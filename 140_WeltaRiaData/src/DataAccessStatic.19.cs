@@ -227,17 +227,17 @@ where r.DoorModelID = @DoorModelID
                 using (IDbCommand cmdImage = Connection.CreateCommand())
                 {
                     cmdImage.CommandText = sCmd;
-                    IDbDataParameter parWSID = cmdImage.CreateParameter();
-                    parWSID.DbType = DbType.Int32;
-                    parWSID.ParameterName = "WSID";
-                    parWSID.Value = WSID;
-                    cmdImage.Parameters.Add(parWSID);
-
                     IDbDataParameter parType = cmdImage.CreateParameter();
                     parType.DbType = DbType.Int32;
                     parType.ParameterName = "Type";
                     parType.Value = (int)ItemType.SERIES;
                     cmdImage.Parameters.Add(parType);
+
+                    IDbDataParameter parWSID = cmdImage.CreateParameter();
+                    parWSID.DbType = DbType.Int32;
+                    parWSID.ParameterName = "WSID";
+                    parWSID.Value = WSID;
+                    cmdImage.Parameters.Add(parWSID);
 
                     using (IDataReader reader = cmdImage.ExecuteReader())
                     {
@@ -529,12 +529,12 @@ where r.DoorModelID = @DoorModelID
             if (resultArray.Length > 0)
             {
                 // The first row's length sets the column count. A later row shorter than that
-                // throws IndexOutOfRangeException, which can happen because empty and "-" cells
-                // are removed per row.
+                // gives empty strings for the missing columns, which can happen because empty and
+                // "-" cells are removed per row.
                 result = new List<List<string>>(resultArray[0].Length);
 
                 for (int index = 0; index < resultArray[0].Length; ++index)
-                    result.Add(resultArray.Select(qq => qq[index]).ToList<string>());
+                    result.Add(resultArray.Select(qq => index < qq.Length ? qq[index] : string.Empty).ToList<string>());
             }
 
 

@@ -312,6 +312,7 @@ namespace WeltaRia.Data
                         {
                             var gawrapper = new GrilleAppDataWrapper();
                             gawrapper.LoadBinarySerialization(MyResourceStream, null);
+                            MyResourceStream.Dispose();
                             result.Questions = gawrapper.Questions;
                             SetDefaultAnswer(result.Questions, result.ParadigmPlusAppConfigTyped);
                         }
@@ -520,6 +521,7 @@ namespace WeltaRia.Data
                         {
                             var gpwrapper =  new GrillePatternDataWrapper();
                             gpwrapper.LoadBinarySerialization(MyResourceStream, null);
+                            MyResourceStream.Dispose();
                             result.Questions = gpwrapper.Questions;
                             SetDefaultAnswer(result.Questions, result.ParadigmPlusAppConfigTyped);
                         }

@@ -272,6 +272,7 @@ namespace WeltaRia.Data
 						{
 							GrilleAppDataWrapper grilleAppWrapper = new GrilleAppDataWrapper();
 							grilleAppWrapper.LoadBinarySerialization(ReadFile, null);
+							ReadFile.Dispose();
 							injectedGrilleApp.Questions = grilleAppWrapper.Questions;
 							SetDefaultAnswer(injectedGrilleApp.Questions, injectedGrilleApp.ParadigmPlusAppConfigTyped);
 						}
@@ -533,6 +534,7 @@ namespace WeltaRia.Data
 						{
 							GrillePatternDataWrapper grillePatternWrapper = new GrillePatternDataWrapper();
 							grillePatternWrapper.LoadBinarySerialization(ReadFile, null);
+							ReadFile.Dispose();
 							injectedGrillePattern.Questions = grillePatternWrapper.Questions;
 							SetDefaultAnswer(injectedGrillePattern.Questions, injectedGrillePattern.ParadigmPlusAppConfigTyped);
 						}

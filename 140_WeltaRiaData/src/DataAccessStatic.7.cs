@@ -110,7 +110,7 @@ namespace WeltaRia.Data
 
                 p = com.CreateParameter();
                 p.ParameterName = "@GPI";
-                p.DbType = DbType.String;
+                p.DbType = DbType.Int32;
                 p.Value = GPI;
                 com.Parameters.Add(p);
                 sb.Append(string.Format("{0}{1}", sb.Length > 0 ? "," : "", p.ParameterName));
@@ -429,10 +429,9 @@ namespace WeltaRia.Data
                             if (((IDataRecord)dr)["HelpImage"] != System.DBNull.Value)
                             {
                                 oA.HelpImage = ((IDataRecord)dr)["HelpImage"].ToString().Trim();
-                                // HasHelp follows the last answer row of the question whose
-                                // HelpImage is not DBNull. A later blank image sets it back to
-                                // false.
-                                oQ.HasHelp = !string.IsNullOrEmpty(oA.HelpImage);
+                                // HasHelp is set once any answer has a non-empty HelpImage, and
+                                // later answers do not clear it.
+                                if (!string.IsNullOrEmpty(oA.HelpImage)) oQ.HasHelp = true;
                             }
 
                             if (((IDataRecord)dr)["HelpDescription"] != System.DBNull.Value)
@@ -656,6 +655,12 @@ namespace WeltaRia.Data
                             if (dataReader["ParentGrillePatternID"] != System.DBNull.Value)
                             {
                                 currentGPI = Convert.ToInt32(dataReader["ParentGrillePatternID"]);
+                                // A pattern that is its own ancestor ends the walk.
+                                if (currentGPI == GPI || parentList.Contains(currentGPI))
+                                {
+                                    currentGPI = -1;
+                                    break;
+                                }
                                 // Every non-null parent is appended in walk order, which gives the
                                 // nearest-first ordering.
                                 parentList.Add(currentGPI);

@@ -355,10 +355,9 @@ namespace WeltaRia.Data
                                 if (dr["HelpImage"] != DBNull.Value)
                                 {
                                     Answer.HelpImage = ((string)dr["HelpImage"]).Trim();
-                                    // HasHelp is set only from answers that have a non-null
-                                    // HelpImage. A later answer with a blank image resets it to
-                                    // false, so the last such answer decides.
-                                    Question.HasHelp = !String.IsNullOrEmpty(Answer.HelpImage);
+                                    // HasHelp is set once any answer has a non-empty HelpImage,
+                                    // and later answers do not clear it.
+                                    if (!String.IsNullOrEmpty(Answer.HelpImage)) Question.HasHelp = true;
                                 }
 
                                 if (dr["HelpDescription"] != DBNull.Value)
@@ -634,6 +633,11 @@ namespace WeltaRia.Data
         internal static List<TransformationMapping> GetTransformationMappings(List<int> SourceWSIDs, IDbConnection Connection)
         {
             List<TransformationMapping> results = new List<TransformationMapping>();
+            // An empty list returns no mappings without querying.
+            if (SourceWSIDs.Count == 0)
+            {
+                return results;
+            }
             string sql = "SELECT * FROM TransformWindowSets WHERE SourceWSID in (";
             foreach (int SourceWSID in SourceWSIDs)
             {

@@ -385,6 +385,7 @@ namespace WeltaRia.Data
             {
                 var windowsetWrapper = new WindowSetDataWrapper();
                 windowsetWrapper.LoadBinarySerialization(stream);
+                stream.Dispose();
                 windowset.Dimensions = windowsetWrapper.Dimensions;
                 windowset.LayoutQuestions = windowsetWrapper.Questions;
                 windowset.SystemSettings = windowsetWrapper.SystemSettings;
@@ -409,6 +410,7 @@ namespace WeltaRia.Data
             {
                 var windowsetWrapper = new WrappingDataWrapper();
                 windowsetWrapper.LoadBinarySerialization(stream);
+                stream.Dispose();
                 wrapping.QuestionGroups = windowsetWrapper.Questions;
                 if (wrapping.QuestionGroups == null)
                 {
@@ -431,6 +433,7 @@ namespace WeltaRia.Data
             {
                 var windowsetWrapper = new WindowGroupDataWrapper();
                 windowsetWrapper.LoadBinarySerialization(stream);
+                stream.Dispose();
                 windowGroup.Dimensions = windowsetWrapper.Dimensions;
             }
             else
@@ -445,6 +448,7 @@ namespace WeltaRia.Data
             {
                 var windowsetWrapper = new WindowDataWrapper();
                 windowsetWrapper.LoadBinarySerialization(stream);
+                stream.Dispose();
                 window.Dimensions = windowsetWrapper.Dimensions;
                 window.QuestionGroups = windowsetWrapper.Questions;
                 window.ObjectType = windowsetWrapper.ObjectType;

@@ -712,12 +712,14 @@ namespace WeltaRia.Data
         }
 
         /// <summary>
-        /// Takes no lock, unlike the other readers on this connection. Returns an empty string when
+        /// Takes the lock, like the other readers on this connection. Returns an empty string when
         /// no row matches or the name is NULL. If several rows matched, the last non-null name read
         /// would win.
         /// </summary>
         public string GetWindowsetStandardGroupName(Guid GroupID)
         {
+            lock (this.m_oLocker)
+            {
             string str = "";
             // Here the Guid is embedded as a quoted string. GetWindowSetStandardGroup instead uses
             // DBFactory.GetGuidSyntax for the provider's own Guid form.
@@ -735,6 +737,7 @@ namespace WeltaRia.Data
                 }
             }
             return str;
+            }
         }
 
         /// <summary>

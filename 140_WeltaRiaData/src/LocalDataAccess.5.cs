@@ -216,7 +216,7 @@ namespace WeltaRia.Data
                     {
                         if (reader.Read())
                         {
-                            sDispName = (string)reader["DISPNAME"];
+                            sDispName = reader["DISPNAME"].ToString();
                         }
                     }
 

@@ -781,8 +781,8 @@ namespace WeltaRia.Data
 
                                 cmd.CommandText = "INSERT INTO SG_Database (ID, Entries, SG, Picture) VALUES(@id,@entries,@sg,@pic)";
                                 cmd.Parameters.AddWithValue("@id", "DATABASE");
-                                cmd.Parameters.AddWithValue("@entries", CommonLibrary.Zip.ZipData(Entry.GetEntriesSerialization()));
-                                cmd.Parameters.AddWithValue("@sg", CommonLibrary.Zip.ZipData(Entry.GetSGSerialization()));
+                                cmd.Parameters.AddWithValue("@entries", CommonLibrary.Zip.ZipData(data.GetEntriesSerialization()));
+                                cmd.Parameters.AddWithValue("@sg", CommonLibrary.Zip.ZipData(data.GetSGSerialization()));
                                 cmd.Parameters.AddWithValue("@pic", new byte[0]);
                                 cmd.CommandType = CommandType.Text;
                                 cmd.ExecuteNonQuery();

@@ -310,7 +310,7 @@ namespace WeltaRia.Data
                         {
                             // This reads DISPNAME, so the stored procedure from Version44 on must
                             // return a DISPNAME column as well.
-                            sRetVal = (string)oDataReader["DISPNAME"];
+                            sRetVal = oDataReader["DISPNAME"].ToString();
                         }
                     }
                 }
