@@ -458,6 +458,29 @@ public class LocalDataAccessTests : IDisposable
     }
 
     [Fact]
+    public void AGrilleAppQuestionHasHelpWhenAnAnswerBeforeOneWithABlankImageHasAnImage()
+    {
+        Execute(new object[] { "@Q", Guid.NewGuid().ToString(), "@A", Guid.NewGuid().ToString(), "@B", Guid.NewGuid().ToString() },
+                "CREATE TABLE GrilleApp (GAI int, DisplayName text, BarThickness real, ExteriorOffset real, InteriorOffset real, InternalOffset real, LightSpeedOffsetHead real, LightSpeedOffsetSide real, MinDistance real, TDL int, Moniker text, GrilleAppOrder int)",
+                "INSERT INTO GrilleApp VALUES (5, 'Colonial', 0.75, 0, 0, 0, 0, 0, 1, 0, 'GA5', 1)",
+                "CREATE TABLE GrilleAppToQuestion (GAI int, QuestionID text)",
+                "CREATE TABLE GrilleAppQuestion (QuestionID text, QuestionType int, uomConversion int, DisplayName text, Visible int, BackendName text, QuestionOrder int)",
+                "CREATE TABLE GrilleAppQuestionToAnswer (GAI int, QuestionID text, AnswerID text)",
+                "CREATE TABLE GrilleAppAnswer (AnswerID text, DisplayName text, HelpImage text, HelpDescription text, BackendName text, AnswerOrder int, FloatValue real, StringValue text, Visible int)",
+                "INSERT INTO GrilleAppToQuestion VALUES (5, @Q)",
+                "INSERT INTO GrilleAppQuestion VALUES (@Q, 0, 0, 'Pattern', 1, 'PATTERN', 1)",
+                "INSERT INTO GrilleAppAnswer VALUES (@A, 'Prairie', 'prairie.png', '', 'PRAIRIE', 1, 0, 'PRAIRIE', 1)",
+                "INSERT INTO GrilleAppAnswer VALUES (@B, 'Plain', '', '', 'PLAIN', 2, 0, 'PLAIN', 1)",
+                "INSERT INTO GrilleAppQuestionToAnswer SELECT 5, @Q, AnswerID FROM GrilleAppAnswer");
+        using (LocalDataAccess data = Open())
+        {
+            Question pattern = Assert.Single(((AGrilleApp)data.GetGrilleApp(5)).Questions);
+            Assert.Equal(2, pattern.Answers.Count);
+            Assert.True(pattern.HasHelp);
+        }
+    }
+
+    [Fact]
     public void AGrilleAppOfTheUseRecordsKeepsItsRecordThroughTheCachePassAndItsUseIsRecorded()
     {
         Execute("CREATE TABLE GrilleApp (GAI int, DisplayName text, BarThickness real, ExteriorOffset real, InteriorOffset real, InternalOffset real, LightSpeedOffsetHead real, LightSpeedOffsetSide real, MinDistance real, TDL int, Moniker text, GrilleAppOrder int)",
