@@ -283,6 +283,7 @@ namespace WeltaRia.Data
 						{
 							GrilleAppDataWrapper InjectedGrilleAppQuestionData = new GrilleAppDataWrapper();
 							InjectedGrilleAppQuestionData.LoadBinarySerialization(InputStream, null);
+							InputStream.Dispose();
 							GrilleAppRet.Questions = InjectedGrilleAppQuestionData.Questions;
 							SetDefaultAnswer(GrilleAppRet.Questions, GrilleAppRet.ParadigmPlusAppConfigTyped);
 						}
@@ -480,6 +481,7 @@ namespace WeltaRia.Data
 						{
 							GrillePatternDataWrapper InjectedGrillePatternQuestionData = new GrillePatternDataWrapper();
 							InjectedGrillePatternQuestionData.LoadBinarySerialization(InputStream, null);
+							InputStream.Dispose();
 							GrillePatternRet.Questions = InjectedGrillePatternQuestionData.Questions;
 							SetDefaultAnswer(GrillePatternRet.Questions, GrillePatternRet.ParadigmPlusAppConfigTyped);
 						}
