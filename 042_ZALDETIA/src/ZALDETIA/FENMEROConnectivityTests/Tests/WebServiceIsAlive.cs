@@ -79,6 +79,30 @@ namespace ZALDETIA.FENMEROConnectivityTests.Tests
                 ErrorCode = (int)FENMEROConnectivityTestErrorCodes.UnableToContactWebService;
                 bReturnVal = false;
             }
+            finally
+            {
+                ICommunicationObject oClient = (oAutoloaderASMX as ICommunicationObject) ?? (oAutoloaderWCF as ICommunicationObject);
+                if (oClient != null)
+                {
+                    try
+                    {
+                        if (oClient.State == CommunicationState.Faulted)
+                        {
+                            oClient.Abort();
+                        }
+                        else
+                        {
+                            oClient.Close();
+                        }
+                    }
+                    catch (Exception)
+                    {
+                        oClient.Abort();
+                    }
+                }
+                oAutoloaderASMX = null;
+                oAutoloaderWCF = null;
+            }
 
             return bReturnVal;
         }
