@@ -44,6 +44,20 @@ namespace ZALDETIA.EDMLCore.Tests
         }
 
         [Fact]
+        public void ALengthAngleLineWithoutItsAngleIsSavedAndReadBack()
+        {
+            SimpleModel model = new SimpleModel { ID = "Sill" };
+            model.Components.Add(new StartPointLengthAngleLineComponent { StartPoint = new TwoDimensionalPoint(new StaticValue("0", "Double"), new StaticValue("0", "Double")), Length = new StaticValue("36", "Double") });
+            XmlDocument document = new XmlDocument();
+            document.AppendChild(model.GenerateEDML(document, document));
+
+            var line = (StartPointLengthAngleLineComponent)AModel.GetFromEDML(document.DocumentElement).Components[0];
+
+            Assert.Equal("36", ((StaticValue)line.Length).Value);
+            Assert.Null(line.Angle);
+        }
+
+        [Fact]
         public void TheLibrarysSimpleModelsAreAskedForByTheTypeNumberOfEDMLModels()
         {
             XmlDocument document = new XmlDocument();

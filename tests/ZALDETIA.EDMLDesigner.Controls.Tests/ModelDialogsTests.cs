@@ -204,6 +204,24 @@ namespace ZALDETIA.EDMLDesigner.Controls.Tests
         }
 
         [Fact]
+        public void AComponentSelectedInTheListStaysListedAndSelected()
+        {
+            var model = new SimpleModel { ID = "Sash" };
+            var first = new StartPointEndPointLineComponent { ID = "Line 1" };
+            var second = new StartPointEndPointLineComponent { ID = "Line 2" };
+            model.Components.Add(first);
+            model.Components.Add(second);
+            var control = new ModelControl { SourceModel = model };
+            ListBox list = Find<ListBox>(control, "lbComponents");
+
+            list.SelectedItem = second;
+
+            Assert.Equal(new object[] { first, second }, list.Items.Cast<object>());
+            Assert.Same(second, list.SelectedItem);
+            Assert.Equal(new[] { second }, control.SelectedComponents);
+        }
+
+        [Fact]
         public void AModelIsShownWithItsComponentsAndConnectionPointsAndAsAComplexModelsChild()
         {
             var model = new SimpleModel { ID = "Sash" };
