@@ -40,7 +40,6 @@ namespace ZALDETIA.AutoloaderLib
         public string GetSerialization()
         {
             string strConfig = "";
-            System.Text.StringBuilder sBuilder;
             byte[] byteata = null;
 
             MemoryStream stream = new MemoryStream();
@@ -68,10 +67,8 @@ namespace ZALDETIA.AutoloaderLib
 	            
             myXMLFile.Flush();
             byteata = stream.ToArray();
-            sBuilder = new System.Text.StringBuilder(byteata.Length);
             // Bytes are decoded as UTF-8, the encoding the writer uses when none is given.
-            sBuilder.Append(System.Text.Encoding.UTF8.GetString(byteata));
-            strConfig = sBuilder.ToString();
+            strConfig = System.Text.Encoding.UTF8.GetString(byteata);
 	                
             //Close and lose the variable holding our file
             myXMLFile.Close() ;

@@ -158,13 +158,8 @@ namespace ZALDETIA.AutoloaderLib
 					if(node.Attributes!=null && node.Attributes["LogFileName"]!=null)
 					{
 						autoloaderNode = node;
-						foreach(XmlAttribute fnames in autoloaderNode.Attributes)
-						{
-							sReturnValue = autoloaderNode.Attributes["LogFileName"].Value;
-							bFoundTag = true;
-							break;
-						}
-				
+						sReturnValue = autoloaderNode.Attributes["LogFileName"].Value;
+						bFoundTag = true;
 						break;	
 					}
 				}

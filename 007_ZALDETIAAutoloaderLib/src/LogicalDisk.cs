@@ -150,10 +150,8 @@ namespace ZALDETIA.AutoloaderLib
 			tw.Flush();
 			array = stream.ToArray();
 
-			System.Text.StringBuilder sb =	new System.Text.StringBuilder(array.Length);
-			sb.Append(System.Text.Encoding.UTF8.GetString(array));
+			result = System.Text.Encoding.UTF8.GetString(array);
 
-			result = sb.ToString();
 			tw.Close();
 			tw = null;
 			stream.Close();

@@ -73,7 +73,6 @@ namespace ZALDETIA.AutoloaderLib
 
 		public string GetSerialization()
 		{
-			StringBuilder sb;
 			string sRet="";
 			byte[] data = null;
 			
@@ -117,10 +116,8 @@ namespace ZALDETIA.AutoloaderLib
 			data = ms.ToArray();
 
 			// create a string from the xml data written to the memory stream
-			sb = new StringBuilder(data.Length);
 			// The writer emits UTF-8, so the bytes are decoded as UTF-8.
-			sb.Append(Encoding.UTF8.GetString(data));
-			sRet = sb.ToString();
+			sRet = Encoding.UTF8.GetString(data);
 
 			// clean-up
 			xmlWriter.Close();

@@ -125,7 +125,6 @@ namespace ZALDETIA.AutoloaderLib
         public string GetSerialization(System.Collections.ArrayList alMachines)
         {
             string strConfig = "";
-            System.Text.StringBuilder sBuilder;
             byte[] byteata = null;
 
             MemoryStream stream = new MemoryStream();
@@ -205,15 +204,9 @@ namespace ZALDETIA.AutoloaderLib
 	            
             myXMLFile.Flush();
             byteata = stream.ToArray();
-            sBuilder = new System.Text.StringBuilder(byteata.Length);
-            // The UTF-8 output is decoded first, so multi-byte characters such as in names
-            // come through as the right chars.
-            char[] decoded = System.Text.Encoding.UTF8.GetChars(byteata);
-            for(int loop=0; loop<decoded.Length;loop++)
-            {
-                sBuilder.Append(decoded[loop]);
-            }
-            strConfig = sBuilder.ToString();
+            // The UTF-8 output is decoded, so multi-byte characters such as in names come
+            // through as the right chars.
+            strConfig = System.Text.Encoding.UTF8.GetString(byteata);
 	                
             //Close and lose the variable holding our file
             myXMLFile.Close() ;

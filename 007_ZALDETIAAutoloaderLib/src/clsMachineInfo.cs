@@ -450,9 +450,7 @@ namespace ZALDETIA.AutoloaderLib
 			// The writer's UTF-8 bytes are decoded back to text. No WriteStartDocument call is
 			// made, so there is no XML declaration.
 			byte[] abXml = msBuffer.ToArray();
-			StringBuilder sbXml = new StringBuilder(abXml.Length);
-			sbXml.Append(Encoding.UTF8.GetString(abXml));
-			string sSerialization = sbXml.ToString();
+			string sSerialization = Encoding.UTF8.GetString(abXml);
 
 			xwWriter.Close();
 			msBuffer.Close();

@@ -742,7 +742,8 @@ namespace ZALDETIA.AutoloaderLib
 
 		private void SetupProgressBar(ProgressBar pbr, int nMin, int nMax, int nBigStep)
 		{
-			// Value is reset to the start of the new range once it is applied, so each new range starts empty.
+			// Value is reset to the start of the new range once it is applied, so each new range
+			// starts empty.
 			pbr.Step = nBigStep;
 			pbr.Minimum = nMin;
 			pbr.Maximum = nMax;
