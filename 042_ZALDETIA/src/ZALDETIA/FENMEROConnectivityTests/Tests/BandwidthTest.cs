@@ -91,27 +91,7 @@ namespace ZALDETIA.FENMEROConnectivityTests.Tests
             }
             finally
             {
-                ICommunicationObject oClient = (oAutoloaderASMX as ICommunicationObject) ?? (oAutoloaderWCF as ICommunicationObject);
-                if (oClient != null)
-                {
-                    try
-                    {
-                        if (oClient.State == CommunicationState.Faulted)
-                        {
-                            oClient.Abort();
-                        }
-                        else
-                        {
-                            oClient.Close();
-                        }
-                    }
-                    catch (Exception)
-                    {
-                        oClient.Abort();
-                    }
-                }
-                oAutoloaderASMX = null;
-                oAutoloaderWCF = null;
+                HelperFunctions.CloseWebService(ref oAutoloaderASMX, ref oAutoloaderWCF);
             }
 
             return bReturnVal;

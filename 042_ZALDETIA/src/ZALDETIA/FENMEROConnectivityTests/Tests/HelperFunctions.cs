@@ -1,3 +1,4 @@
+using System;
 using System.ServiceModel;
 using System.ServiceModel.Channels;
 
@@ -54,6 +55,37 @@ namespace ZALDETIA.FENMEROConnectivityTests.Tests
                 EndpointAddress addr = new EndpointAddress(sRemoteServer + sAutoloaderService);
                 oAutoloaderASMX = new ZALDETIA.FENMEROConnectivityTests.sAutoloader.AutoloaderServicesSoapClient(oWSBinding, addr);
             }
+        }
+
+        /// <summary>
+        /// Closes whichever client CreateWebService made (aborting a faulted one, or one that
+        /// fails to close) and clears both references.
+        /// </summary>
+        internal static void CloseWebService(
+            ref ZALDETIA.FENMEROConnectivityTests.sAutoloader.AutoloaderServicesSoapClient oAutoloaderASMX,
+            ref IAutoloaderServicesWCF oAutoloaderWCF)
+        {
+            ICommunicationObject oClient = (oAutoloaderASMX as ICommunicationObject) ?? (oAutoloaderWCF as ICommunicationObject);
+            if (oClient != null)
+            {
+                try
+                {
+                    if (oClient.State == CommunicationState.Faulted)
+                    {
+                        oClient.Abort();
+                    }
+                    else
+                    {
+                        oClient.Close();
+                    }
+                }
+                catch (Exception)
+                {
+                    oClient.Abort();
+                }
+            }
+            oAutoloaderASMX = null;
+            oAutoloaderWCF = null;
         }
     }
 
