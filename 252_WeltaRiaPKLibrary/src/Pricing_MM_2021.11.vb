@@ -527,9 +527,10 @@ Partial Public Class Pricing_MM_2021
 
                 End If
 
-                ' This multiplication also applies when neither loose-sash branch ran. In that
-                ' case it scales the price carried over from the earlier steps.
-                If blnIsSUAll Then
+                ' For exterior doors this multiplication applies only after a loose-sash branch,
+                ' since the carried-over price already counts each panel. For other units it also
+                ' scales the price carried over from the earlier steps.
+                If blnIsSUAll And (IsLooseSash Or Not IsExteriorDoor) Then
                     price = price * tempPanels
                 End If
 
