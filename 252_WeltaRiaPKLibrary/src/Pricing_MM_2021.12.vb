@@ -231,7 +231,7 @@ Partial Public Class Pricing_MM_2021
 
     Select Case strReturn
       Case "Jamb Finish"
-        Return sngAddlJambCost
+        Return x + sngAddlJambCost
     End Select
     ' Any other strReturn gives 0, because Nothing converts to 0 as a Single.
     Return Nothing
