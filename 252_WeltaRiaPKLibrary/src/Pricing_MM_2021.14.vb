@@ -204,7 +204,7 @@ Partial Public Class Pricing_MM_2021
         ' and their transoms. Any other series gets no glass, spacer or preserve price here,
         ' though the engineered and impact blocks below still run.
         If (sSeriesName = "Forgent Series") Or ((oIsFSCSlidingDoor = True Or oIsFSCSlidingDoorTransom = True Or oIsSlidingDoor = True) And sSeriesName = "Teutonic Series") Then
-            If strReturn = "Forgent Glass Price" Then
+            If strReturn = "Forgent Glass Price" Or strReturn = "Forgent Glass Base Price" Then
 
                 If oRectangle = True Then
                     If (oIsFSCSlidingDoor = True Or oIsFSCSlidingDoorTransom = True) And sSeriesName = "Teutonic Series" Then
@@ -517,7 +517,7 @@ Partial Public Class Pricing_MM_2021
                         ' The oversize check uses the glass subunit's own size, not the split
                         ' opening area. For example, 72 by 90 glass is 6480 / 144 = 45 square
                         ' feet, which is over 40. In this call dPrice starts at 0, because only
-                        ' the "Forgent Glass Price" call fills it, so here it collects just the
+                        ' the glass price and base price calls fill it, so here it collects just the
                         ' extra interlayer charge that is added into the impact total.
                         If sBackEndGlassType.StartsWith("Lami") And (dGlassWidth * dGlassHeight) / 144 > 40 Then
                             If sGlassTypeValue.Contains("PVB") Then

@@ -379,10 +379,7 @@ Partial Public Class Pricing_MM_2021
       Case "ReturnForgentGlassBasePrice"
         If oWindow Is Nothing Then Exit Function
         FunctionFound = True
-        ' This same component text, "Glass Base Price", is also passed by ReturnGlassBasePrice.
-        ' Here it goes to ForgentGlassPrice, and there to GlassPrice, so which helper runs
-        ' depends on the rule name and not on the text.
-        Dim ComponentName As String = "Glass Base Price"
+        Dim ComponentName As String = "Forgent Glass Base Price"
         Return ForgentGlassPrice(oCommon, oWindow, ComponentName)
 
       Case "ReturnForgentGlassSpacerPrice"
@@ -427,9 +424,6 @@ Partial Public Class Pricing_MM_2021
       Case "ReturnGlassBasePrice"
         If oWindow Is Nothing Then Exit Function
         FunctionFound = True
-        ' This shares the "Glass Base Price" text with ReturnForgentGlassBasePrice but is priced
-        ' by GlassPrice rather than ForgentGlassPrice. Changing the text in one place does not
-        ' change the other.
         Dim ComponentName As String = "Glass Base Price"
         Return GlassPrice(oCommon, oWindow, ComponentName)
 
