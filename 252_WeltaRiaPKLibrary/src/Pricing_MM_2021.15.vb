@@ -733,7 +733,7 @@ Partial Public Class Pricing_MM_2021
         ' High Altitude glass will have an extra charge added per glass
         If sBackEndHighAltitude = "Yes" Then
             Dim sThickness As String = "DBL"
-            If sSDT = "TPL" Then
+            If sNGI = "TPL" Then
                 sThickness = "TPL"
             End If
             sPrice = oGlassSU.LookupPricingAttr("HA", sPKG, sThickness, "-", iPriceBookID)
