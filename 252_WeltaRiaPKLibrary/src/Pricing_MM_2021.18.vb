@@ -387,9 +387,9 @@ Partial Public Class Pricing_MM_2021
 					VinylCost = DataAccess.LookupPricingAttr("Beige Vinyl Add - Latitude SPT", "0", QuestionNominalSize, "", PriceBookID)
 				ElseIf XDr = True And QuestionFrenchHinged = True Then
 					VinylCost = DataAccess.LookupPricingAttr("Beige Vinyl Add - Latitude French XD", "0", QuestionNominalSize, "", PriceBookID)
-				ElseIf XDr = True And QuestionFrenchHinged = False Then
+				ElseIf XDr = True And QuestionFrenchHinged = False And QuestionHinging <> "SDLT" Then
 					VinylCost = DataAccess.LookupPricingAttr("Beige Vinyl Add - Latitude Non French XD", "0", QuestionNominalSize, "", PriceBookID)
-				ElseIf XDr = True And QuestionHinging = "Sidelite" Then
+				ElseIf XDr = True And QuestionHinging = "SDLT" Then
 					VinylCost = DataAccess.LookupPricingAttr("Beige Vinyl Add - Latitude Sdlt XD", "0", QuestionNominalSize, "", PriceBookID)
 				ElseIf XDrT = True Then
 					VinylCost = DataAccess.LookupPricingAttr("Beige Vinyl Add - Latitude XDT", "0", QuestionNominalSize, "", PriceBookID)
