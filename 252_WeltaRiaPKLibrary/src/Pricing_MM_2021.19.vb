@@ -52,7 +52,7 @@ Partial Public Class Pricing_MM_2021
         bUnitAllReturn = False
         ' Only the first window (index 1) of a center-picture set in configuration 1 is flagged,
         ' and only for a double hung bay; the flag then drops that window's screen charge.
-        If oWindow.ProductConfiguration = 1 AndAlso strCenterPicture = "Yes" AndAlso oWindow.ParentWindowset.Windows(1) Is oWindow Then
+        If oWindow.ProductConfiguration = 1 AndAlso strCenterPicture = "Yes" AndAlso oWindow.ParentWindowset IsNot Nothing AndAlso oWindow.ParentWindowset.Windows(1) Is oWindow Then
             If bDoubleHungBay Then
                 bUnitAllReturn = True
             End If
@@ -178,10 +178,10 @@ Partial Public Class Pricing_MM_2021
         bDoor = False
         bWindow = False
         For Each thisWindow In parentSMG.WIDs
-            If CC_IsDoor(oWindow) Then
+            If CC_IsDoor(CType(thisWindow, Window)) Then
                 bDoor = True
             End If
-            If CC_IsWindow(oWindow) Then
+            If CC_IsWindow(CType(thisWindow, Window)) Then
                 bWindow = True
             End If
         Next
