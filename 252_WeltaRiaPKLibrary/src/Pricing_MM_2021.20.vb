@@ -319,12 +319,14 @@ Partial Public Class Pricing_MM_2021
                 AreaDenominatorInt = AreaDenominatorInt / 12
                 AreaNumeratorInt = AreaNumeratorInt / 12
 
-                ' The interior charge uses the exterior "594" rates. In this branch the box-size
-                ' film is added without checking Performance.
+                ' The interior charge uses the exterior "594" rates. As outside, box-size film is
+                ' added only under Blast Mitigation.
                 If HasPanel4500Glass = True Or HasSlidingDoorTransom = True Or (IsSlideDoor = True And panelnum = 1) Then
                     IntFinishPrice = AreaNumeratorInt * ExtFrmPrice
                     IntFinishPrice += AreaDenominatorInt * (ExtFrmPrice / 2)
-                    IntFinishPrice += (boxsize * CBoxFilmC5)
+                    If PrdFinish = "Blast Mitigation" Then
+                        IntFinishPrice += (boxsize * CBoxFilmC5)
+                    End If
                 Else
                     If IntFilmFrameColor <> "None" Then
                         If HasExteriorDoorSill = True And Sill.Contains("Aluminum") Then
@@ -337,7 +339,7 @@ Partial Public Class Pricing_MM_2021
                     End If
                     If Not IntFilmSashColor = "None" Then
                         IntSashPrice = (perim * ExtSashPrice)
-                        If Not PrdFinish = "Blast Mitigation" Then
+                        If PrdFinish = "Blast Mitigation" Then
                             IntSashPrice += (perim * CBoxFilmC5)
                         End If
                     End If
