@@ -326,9 +326,9 @@ Partial Public Class Pricing_MM_2021
 			If (bCC_IsTripleSlider Or bCC_IsPictureSlider) Then
 				' Sash sizes replace the rough-opening area here, rounded to 0.01 sq ft. For
 				' example, a 30 × 45 flanker gives 9.375, which becomes 9.38.
-				If sSashSplit < 0.25 And Not oGlassSU.SubUnitName = "Center Glass" Then
+				If sSashSplit <= 0.25 And Not oGlassSU.SubUnitName = "Center Glass" Then
 					sTotalSQFtOfGlass = CSng(Round(sFlankerSashOSMWidth * sFlankerSashOSMHeight / 144.0F, 0.01, RoundDirection.Nearest))
-				ElseIf sSashSplit < 0.25 And oGlassSU.SubUnitName = "Center Glass" Then
+				ElseIf sSashSplit <= 0.25 And oGlassSU.SubUnitName = "Center Glass" Then
 					sTotalSQFtOfGlass = CSng(Round(sCenterSashOSMWidth * sCenterSashOSMHeight / 144.0F, 0.01, RoundDirection.Nearest))
 				ElseIf sSashSplit > 0.25 Then
 					' Above a 0.25 split, every sub-unit is charged the centre sash area, flankers
