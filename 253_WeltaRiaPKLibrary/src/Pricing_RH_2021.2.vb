@@ -386,13 +386,13 @@ Partial Public Class Pricing_RH_2021
             If CSSharedFunctions.CC_IsExteriorDoor(owindow1) = True _
                 Or CSSharedFunctions.CC_IsSlidingDoor(owindow1) = True _
                 Or CSSharedFunctions.CC_IsFoldingDoorOrWindow(owindow1) _
-                Or CSSharedFunctions.CC_IsWindowWithFloorSill(oWindow) = True Then bDoor = True
+                Or CSSharedFunctions.CC_IsWindowWithFloorSill(owindow1) = True Then bDoor = True
             If CSSharedFunctions.CC_IsCasementProduct(owindow1) = True Then bKnockout = True
             If CSSharedFunctions.CC_IsSlidingDoor(owindow1) = True Then bSlider = True
             If CSSharedFunctions.CC_IsDoubleHung(owindow1) = True Then bDH = True
             If CSSharedFunctions.CC_IsRadiusHead(owindow1) = True OrElse CSSharedFunctions.CC_IsFullCircleOval(owindow1) = True Then
                 bRadHead = True
-                If Not owindow1.Shape = 26 Or Not owindow1.Shape = 27 Then
+                If Not owindow1.Shape = 26 And Not owindow1.Shape = 27 Then
                     bRadiusBack = True
                 End If
             End If
@@ -509,15 +509,15 @@ Partial Public Class Pricing_RH_2021
                 strWindowset = "OV"
             ElseIf (oWindowset.Shape = WindowTypes.Angle2 Or oWindowset.Shape = WindowTypes.Angle3 Or oWindowset.Shape = WindowTypes.Angle4 Or oWindowset.Shape = WindowTypes.Angle5) And Not strWindowset = "OV" Then
                 strWindowset = "EH"
-            ElseIf (oWindowset.Shape = 26 Or oWindowset.Shape = 27) And (Not strWindowset = "OV" Or Not strWindowset = "EH") Then
+            ElseIf (oWindowset.Shape = 26 Or oWindowset.Shape = 27) And (Not strWindowset = "OV" And Not strWindowset = "EH") Then
                 strWindowset = "GT"
-            ElseIf oWindowset.Shape = WindowTypes.Any4Angle And (Not strWindowset = "OV" Or Not strWindowset = "EH" Or Not strWindowset = "GT") Then
+            ElseIf oWindowset.Shape = WindowTypes.Any4Angle And (Not strWindowset = "OV" And Not strWindowset = "EH" And Not strWindowset = "GT") Then
                 strWindowset = "FC"
-            ElseIf (oWindowset.Shape = WindowTypes.HalfCircleX Or oWindowset.Shape = WindowTypes.HalfCircleY) And (Not strWindowset = "OV" Or Not strWindowset = "EH" Or Not strWindowset = "GT" Or Not strWindowset = "FC") Then
+            ElseIf (oWindowset.Shape = WindowTypes.HalfCircleX Or oWindowset.Shape = WindowTypes.HalfCircleY) And (Not strWindowset = "OV" And Not strWindowset = "EH" And Not strWindowset = "GT" And Not strWindowset = "FC") Then
                 strWindowset = "HC"
-            ElseIf (oWindowset.Shape = WindowTypes.QuarterCircleX Or oWindowset.Shape = WindowTypes.QuarterCircleY) And (Not strWindowset = "OV" Or Not strWindowset = "EH" Or Not strWindowset = "GT" Or Not strWindowset = "FC" Or Not strWindowset = "HC") Then
+            ElseIf (oWindowset.Shape = WindowTypes.QuarterCircleX Or oWindowset.Shape = WindowTypes.QuarterCircleY) And (Not strWindowset = "OV" And Not strWindowset = "EH" And Not strWindowset = "GT" And Not strWindowset = "FC" And Not strWindowset = "HC") Then
                 strWindowset = "QTR"
-            ElseIf (oWindowset.Shape = WindowTypes.Trap5 Or oWindowset.Shape = WindowTypes.Trap2 Or oWindowset.Shape = WindowTypes.Trap6 Or oWindowset.Shape = WindowTypes.Trap3) And (Not strWindowset = "OV" Or Not strWindowset = "EH" Or Not strWindowset = "GT" Or Not strWindowset = "FC" Or Not strWindowset = "HC" Or Not strWindowset = "QTR") Then
+            ElseIf (oWindowset.Shape = WindowTypes.Trap5 Or oWindowset.Shape = WindowTypes.Trap2 Or oWindowset.Shape = WindowTypes.Trap6 Or oWindowset.Shape = WindowTypes.Trap3) And (Not strWindowset = "OV" And Not strWindowset = "EH" And Not strWindowset = "GT" And Not strWindowset = "FC" And Not strWindowset = "HC" And Not strWindowset = "QTR") Then
                 strWindowset = "SEG"
             End If
         Next
@@ -983,7 +983,7 @@ Partial Public Class Pricing_RH_2021
                         extMiteredRadius = oCommon.LookupPricingAttr(strWindowset, "12", "-", "-", lVendorID)
                     ElseIf bUltra And Not extCase = "No Casing" And Not extCase = "Casing Prep Only" Then
                         extMiteredRadius = oCommon.LookupPricingAttr("Yes", "13", "-", "-", lVendorID)
-                    ElseIf bIsVinyl And Not bIsForgent And Not (extCase = "No Casing" Or extCase = """J"" Channel" Or extCase = "Stucco Fin" Or extCase = "Nail Fin") Then
+                    ElseIf bIsVinyl And Not bIsForgent And Not (extCase = "No Casing" Or extCase = """J"" Channel" Or extCase = "Stucco Fin" Or extCase = "Nailing Fin") Then
                         extMiteredRadius = oCommon.LookupPricingAttr(strWindowset, "14", "-", "-", lVendorID)
                     ElseIf bIsVinyl And Not bIsForgent And Not extCase = "No Casing" Then
                         extMiteredRadius = oCommon.LookupPricingAttr(strWindowset, "15", "-", "-", lVendorID)
@@ -1547,7 +1547,7 @@ Partial Public Class Pricing_RH_2021
                     ' Only more than 0.1 ft of remaining length is priced per foot, and that
                     ' replaces the catalog amount.
                     If extArchCasingLen > 0.1 Then
-                        If bRadHead And extIntCase.Contains("Colonial") Or extIntCase.Contains("Ranch") Then
+                        If bRadHead And (extIntCase.Contains("Colonial") Or extIntCase.Contains("Ranch")) Then
                             Dim strIntBrand As String = "Milenix"
                             If bIsVinyl Then
                                 strIntBrand = "WELROTEC"
