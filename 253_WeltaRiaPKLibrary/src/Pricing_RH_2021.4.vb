@@ -373,7 +373,7 @@ Partial Public Class Pricing_RH_2021
     ''' </summary>
     Private Function ImpactGlassPrice(ByVal oCommon As VSACommon, ByVal oGlassSU As WeltaRia.Window) As Single
         Dim pb_id As Integer
-        Dim portion = 0
+        Dim portion As Single = 0
         Dim bIsLooseGlass As Boolean
 
         Dim oRoot As WeltaRia.Window = oGlassSU
