@@ -180,8 +180,8 @@ Partial Public Class Pricing_RH_2021 : Inherits VSAPKLibrary
 
     Dim sSeries As String = oWindow.SeriesName
     ' Forgent and Teutonic series add a series-keyed 309 charge on top of the general prep charge.
-    ' The drill-only answer uses its own row.
-    If sSeries.Contains("Forgent") Or sSeries.Contains("Teutonic") Then
+    ' For Forgent, the drill-only answer uses its own row.
+    If sSeries.Contains("Forgent") Then
       If sPrepInstallation = "Yes" Then
         If sInstallationPrep = "Drill for Installation Only" Then
           PrepForInstallationPrice += oCommon.LookupPricingAttr("Yes", "309", "Forgent", "Drill", nPriceBook) 'ADD hardware mutiplier 309 - to unit, Forgent Prep Change
