@@ -254,7 +254,7 @@ Partial Public Class Pricing_RH_2021
         End If
 
         'kick out no lites attached to this sub-unit
-        If iNumberOfLites = 0 And Not (oStartWindow.Grillepattern Is Nothing OrElse oStartWindow.Grillepattern.GPI = 25 Or oStartWindow.Grillepattern.GPI = 1325) Then
+        If iNumberOfLites = 0 And Not (oStartWindow.Grillepattern Is Nothing OrElse oStartWindow.Grillepattern.GPI = 25 OrElse oStartWindow.Grillepattern.GPI = 1325) Then
             Exit Sub
         End If
 
