@@ -321,6 +321,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                                             balanceColor_bk = "WH"
                                                         End If
 
+                                                        PartDescrip = ""
                                                         FillAttributeDataset(SelQuery, datatab)
                                                         For Each row As DataRow In datatab.Rows
                                                             If row IsNot Nothing Then
@@ -346,7 +347,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                                             AddNewAssemblyInstruction(oUnitMLB, "Bottom Sash Balance Callout", val)
                                                         End If
 
-                                                        If Not (TempWindow1.SubUnitName = "Upper Glass" And SourceWindow.Shape.Equals("Rectangle")) Then
+                                                        If Not (TempWindow1.SubUnitName = "Upper Glass" And SourceWindow.Shape = WindowTypes.Rectangle) Then
 
                                                             MultlevelBomIns.Add(New MultilevelBomInstruction("Component Part Name", PurchaseDesc))
                                                             CreatePartByLookup(LocalBom, "Hardware", "BBL", PartDescrip, PurchaseDesc, 1, "", "Balance", SequenceCode, MultlevelBomIns, Nothing)
@@ -360,7 +361,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                                         ' callout piece.
                                                         If SubUnitType.Contains("Balances") AndAlso (SubUnitType.Contains("Left") Or SubUnitType.Contains("Right")) AndAlso balancecolor = "Pre-#904" Then
                                                             Dim IsREGClip As Boolean = val.Contains("REG")
-                                                            Dim IsHDClip As Boolean = val.Contains("HD")
+                                                            Dim IsHDClip As Boolean = val.Contains("HD") AndAlso Not val.Contains("XHD")
                                                             Dim IsXHDClip As Boolean = val.Contains("XHD")
 
                                                             If IsREGClip Then
@@ -733,6 +734,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                                     Dim rightSideBalance_copies As String = ""
                                                     Dim rightSideBalance As String = ""
                                                     Dim colorSKU As String = ""
+                                                    PartDescrip = ""
 
                                                     If TempWindow1.SubUnitName = "Upper Glass" Then
                                                         PurchaseDesc = partString
