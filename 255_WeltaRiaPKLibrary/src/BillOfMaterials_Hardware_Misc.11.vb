@@ -202,7 +202,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                                         actualWidth = SharedLibrary.MathHelpers.Round(g.Width, 2, CommonLibrary.GeneralMath.RoundDirection.AwayFromZero)
                                                         actualHeight = SharedLibrary.MathHelpers.Round(g.Height, 2, CommonLibrary.GeneralMath.RoundDirection.AwayFromZero)
                                                         actualGlassHeight = SharedLibrary.MathHelpers.Round(g.Height, 2, CommonLibrary.GeneralMath.RoundDirection.Up)
-                                                        If (oDimensions.CurrentAnswer.BackendName.Contains("Cottage") Or oDimensions.CurrentAnswer.BackendName = "Custom") AndAlso balance.SubUnitName = "Lower Glass" Then
+                                                        If oDimensions IsNot Nothing AndAlso oDimensions.CurrentAnswer IsNot Nothing AndAlso (oDimensions.CurrentAnswer.BackendName.Contains("Cottage") Or oDimensions.CurrentAnswer.BackendName = "Custom") AndAlso balance.SubUnitName = "Lower Glass" Then
                                                             Dim TopandBottomGlassHeight_1 As Single = SourceWindow.glass(0).Height
                                                             Dim TopandBottomGlassHeight_2 As Single = SourceWindow.glass(1).Height
                                                             actualHeight = SharedLibrary.MathHelpers.Round((TopandBottomGlassHeight_1 + TopandBottomGlassHeight_2) / 2, 2, CommonLibrary.GeneralMath.RoundDirection.AwayFromZero)
