@@ -395,29 +395,29 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                 Multiplier = iNum
                                 Select Case iCheckRailLockFinish
                                     Case "Antique Brass"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5098300", "Sash Keeper", Multiplier, hardwarefinishalias, "Sash Keeper", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5098300", "Sash Keeper", Multiplier, iCheckRailLockFinish, "Sash Keeper", strProductSequenceCodeFrame, instList)
                                     Case "Antique Nickel"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5114900", "Sash Keeper", Multiplier, hardwarefinishalias, "Sash Keeper", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5114900", "Sash Keeper", Multiplier, iCheckRailLockFinish, "Sash Keeper", strProductSequenceCodeFrame, instList)
                                     Case "Bright Brass"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5049300", "Sash Keeper", Multiplier, hardwarefinishalias, "Sash Keeper", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5049300", "Sash Keeper", Multiplier, iCheckRailLockFinish, "Sash Keeper", strProductSequenceCodeFrame, instList)
                                     Case "Beige"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5053620", "Sash Keeper", Multiplier, hardwarefinishalias, "Sash Keeper", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5053620", "Sash Keeper", Multiplier, iCheckRailLockFinish, "Sash Keeper", strProductSequenceCodeFrame, instList)
                                     Case "Clay (Rustic)"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5043090", "Sash Keeper", Multiplier, hardwarefinishalias, "Sash Keeper", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5043090", "Sash Keeper", Multiplier, iCheckRailLockFinish, "Sash Keeper", strProductSequenceCodeFrame, instList)
                                     Case "Dull (Brushed) Chrome"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5099570", "Sash Keeper", Multiplier, hardwarefinishalias, "Sash Keeper", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5099570", "Sash Keeper", Multiplier, iCheckRailLockFinish, "Sash Keeper", strProductSequenceCodeFrame, instList)
                                     Case "Matte Black"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5154010", "Sash Keeper", Multiplier, hardwarefinishalias, "Sash Keeper", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5154010", "Sash Keeper", Multiplier, iCheckRailLockFinish, "Sash Keeper", strProductSequenceCodeFrame, instList)
                                     Case "Oil Rubbed"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5134120", "Sash Keeper", Multiplier, hardwarefinishalias, "Sash Keeper", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5134120", "Sash Keeper", Multiplier, iCheckRailLockFinish, "Sash Keeper", strProductSequenceCodeFrame, instList)
                                     Case "Rustic Umber"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5099180", "Sash Keeper", Multiplier, hardwarefinishalias, "Sash Keeper", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5099180", "Sash Keeper", Multiplier, iCheckRailLockFinish, "Sash Keeper", strProductSequenceCodeFrame, instList)
                                     Case "Satin Nickel"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5113130", "Sash Keeper", Multiplier, hardwarefinishalias, "Sash Keeper", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5113130", "Sash Keeper", Multiplier, iCheckRailLockFinish, "Sash Keeper", strProductSequenceCodeFrame, instList)
                                     Case "White"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5048490", "Sash Keeper", Multiplier, hardwarefinishalias, "Sash Keeper", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5048490", "Sash Keeper", Multiplier, iCheckRailLockFinish, "Sash Keeper", strProductSequenceCodeFrame, instList)
                                     Case "Custom Hardware Color"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "", "Sash Keeper", Multiplier, hardwarefinishalias, "Sash Keeper", strProductSequenceCodeFrame, instList, CustomList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "", "Sash Keeper", Multiplier, iCheckRailLockFinish, "Sash Keeper", strProductSequenceCodeFrame, instList, CustomList)
                                         bomHardware.Parts(bomHardware.Parts.Count - 1).SpecialOrder = True
                                 End Select
                             End If
@@ -648,7 +648,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                         Case "Rustic Umber"
                                             CreatePartByLookup(bom, "Hardware", "", "5159480", sLift, Multiplier, sashlifthandlecolor, "Sash Lift Handle", strProductSequenceCodeFrame, instList)
                                         Case "Satin Nickel"
-                                            CreatePartByLookup(bom, "Hardware", "", "5159200", "Sash Lift Handle", Multiplier, sashlifthandlecolor, "Sash Lift Handle", strProductSequenceCodeFrame, instList)
+                                            CreatePartByLookup(bom, "Hardware", "", "5159200", sLift, Multiplier, sashlifthandlecolor, "Sash Lift Handle", strProductSequenceCodeFrame, instList)
                                         Case "White"
                                             CreatePartByLookup(bom, "Hardware", "", "5160010", sLift, Multiplier, sashlifthandlecolor, "Sash Lift Handle", strProductSequenceCodeFrame, instList)
                                         Case "Custom Hardware Color"
@@ -811,7 +811,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                         Case "White"
                                             CreatePartByLookup(bom, "Hardware", "", "5068600", "Sash Lift Handle", Multiplier, sashlifthandlecolor, "Sash Lift Handle", strProductSequenceCodeFrame, instList)
                                         Case "Custom Hardware Color"
-                                            CreatePartByLookup(bom, "Hardware", "", "", "Sash Lock", Multiplier, sashlifthandlecolor, "Sash Lift Handle", strProductSequenceCodeFrame, instList, CustomList)
+                                            CreatePartByLookup(bom, "Hardware", "", "", "Sash Lift Handle", Multiplier, sashlifthandlecolor, "Sash Lift Handle", strProductSequenceCodeFrame, instList, CustomList)
                                             bom.Parts(bom.Parts.Count - 1).SpecialOrder = True
                                     End Select
                                 ElseIf sashlift = "Traditional Style" Then
@@ -835,7 +835,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                         Case "White"
                                             CreatePartByLookup(bom, "Hardware", "", "5150510", "Sash Lift Handle", Multiplier, sashlifthandlecolor, "Sash Lift Handle", strProductSequenceCodeFrame, instList)
                                         Case "Custom Hardware Color"
-                                            CreatePartByLookup(bom, "Hardware", "", "", "Sash Lock", Multiplier, sashlifthandlecolor, "Sash Lift Handle", strProductSequenceCodeFrame, instList, CustomList)
+                                            CreatePartByLookup(bom, "Hardware", "", "", "Sash Lift Handle", Multiplier, sashlifthandlecolor, "Sash Lift Handle", strProductSequenceCodeFrame, instList, CustomList)
                                             bom.Parts(bom.Parts.Count - 1).SpecialOrder = True
                                     End Select
                                 ElseIf sashlift = "Curved Style" Then
@@ -863,7 +863,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                         Case "White"
                                             CreatePartByLookup(bom, "Hardware", "", "5160010", "Sash Lift Handle", Multiplier, sashlifthandlecolor, "Sash Lift Handle", strProductSequenceCodeFrame, instList)
                                         Case "Custom Hardware Color"
-                                            CreatePartByLookup(bom, "Hardware", "", "", "Sash Lock", Multiplier, sashlifthandlecolor, "Sash Lift Handle", strProductSequenceCodeFrame, instList, CustomList)
+                                            CreatePartByLookup(bom, "Hardware", "", "", "Sash Lift Handle", Multiplier, sashlifthandlecolor, "Sash Lift Handle", strProductSequenceCodeFrame, instList, CustomList)
                                             bom.Parts(bom.Parts.Count - 1).SpecialOrder = True
                                     End Select
                                 End If
@@ -940,29 +940,29 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                 Multiplier = iNum
                                 Select Case iCheckRailLockFinish
                                     Case "Antique Brass"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5099000", "Sash Lock", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5099000", "Sash Lock", Multiplier, iCheckRailLockFinish, "Sash Lock", strProductSequenceCodeFrame, instList)
                                     Case "Antique Nickel"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5114920", "Sash Lock", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5114920", "Sash Lock", Multiplier, iCheckRailLockFinish, "Sash Lock", strProductSequenceCodeFrame, instList)
                                     Case "Bright Brass"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5052470", "Sash Lock", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5052470", "Sash Lock", Multiplier, iCheckRailLockFinish, "Sash Lock", strProductSequenceCodeFrame, instList)
                                     Case "Beige"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5054620", "Sash Lock", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5054620", "Sash Lock", Multiplier, iCheckRailLockFinish, "Sash Lock", strProductSequenceCodeFrame, instList)
                                     Case "Clay (Rustic)"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5051020", "Sash Lock", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5051020", "Sash Lock", Multiplier, iCheckRailLockFinish, "Sash Lock", strProductSequenceCodeFrame, instList)
                                     Case "Dull (Brushed) Chrome"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5098560", "Sash Lock", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5098560", "Sash Lock", Multiplier, iCheckRailLockFinish, "Sash Lock", strProductSequenceCodeFrame, instList)
                                     Case "Matte Black"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5153560", "Sash Lock", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5153560", "Sash Lock", Multiplier, iCheckRailLockFinish, "Sash Lock", strProductSequenceCodeFrame, instList)
                                     Case "Oil Rubbed"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5134350", "Sash Lock", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5134350", "Sash Lock", Multiplier, iCheckRailLockFinish, "Sash Lock", strProductSequenceCodeFrame, instList)
                                     Case "Rustic Umber"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5099720", "Sash Lock", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5099720", "Sash Lock", Multiplier, iCheckRailLockFinish, "Sash Lock", strProductSequenceCodeFrame, instList)
                                     Case "Satin Nickel"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5113260", "Sash Lock", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5113260", "Sash Lock", Multiplier, iCheckRailLockFinish, "Sash Lock", strProductSequenceCodeFrame, instList)
                                     Case "White"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "5051690", "Sash Lock", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "5051690", "Sash Lock", Multiplier, iCheckRailLockFinish, "Sash Lock", strProductSequenceCodeFrame, instList)
                                     Case "Custom Hardware Color"
-                                        CreatePartByLookup(bomHardware, "Hardware", "", "", "Sash Lock", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList, CustomList)
+                                        CreatePartByLookup(bomHardware, "Hardware", "", "", "Sash Lock", Multiplier, iCheckRailLockFinish, "Sash Lock", strProductSequenceCodeFrame, instList, CustomList)
                                         bomHardware.Parts(bomHardware.Parts.Count - 1).SpecialOrder = True
                                 End Select
                             End If
@@ -990,16 +990,16 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                 End If
                             End If
 
+                        ElseIf Model = "#916" Then
+                            instList.Add(New MultilevelBomInstruction("Component Part Name", "Sash Lock"))
+
+                            ' The #916 lock is listed as two lines, a base and a cover, each a
+                            ' single item for every finish.
+                            CreatePartByLookup(bom, "Hardware", "", "5162100", "Sash Lock Base", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList)
+                            instList.Add(New MultilevelBomInstruction("Component Part Name", "Sash Lock"))
+                            CreatePartByLookup(bom, "Hardware", "", "5162180", "Sash Lock Cover", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList)
+
                         End If
-
-                    ElseIf Model = "#916" Then
-                        instList.Add(New MultilevelBomInstruction("Component Part Name", "Sash Lock"))
-
-                        ' The #916 lock is listed as two lines, a base and a cover, each a
-                        ' single item for every finish.
-                        CreatePartByLookup(bom, "Hardware", "", "5162100", "Sash Lock Base", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList)
-                        instList.Add(New MultilevelBomInstruction("Component Part Name", "Sash Lock"))
-                        CreatePartByLookup(bom, "Hardware", "", "5162180", "Sash Lock Cover", Multiplier, hardwarefinishalias, "Sash Lock", strProductSequenceCodeFrame, instList)
 
                     End If
 
