@@ -1097,12 +1097,12 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                     sOperatorTiltArmLocOne = oFramerightForgent.Name & " Lock Drive Location"
                     sOperatorTiltArmLocOneFraction = oFramerightForgent.Name & " Lock Drive Location (Fractional Inches)"
 
-                    If oMLB.Instructions("Mull Post  V1 Lock Drive Location") Is Nothing Then
+                    If oMLB.Instructions(sOperatorTiltArmLocOne) Is Nothing Then
                         Dim oInstructioLockdriveLoc As New MultilevelBomInstruction(sOperatorTiltArmLocOne, CStr(dHardwareLockKit))
                         oMLB.Instructions.Add(oInstructioLockdriveLoc)
                     End If
 
-                    If oMLB.Instructions("Mull Post  V1 Lock Drive Location (Fractional Inches)") Is Nothing Then
+                    If oMLB.Instructions(sOperatorTiltArmLocOneFraction) Is Nothing Then
                         Dim oInstructioLockdriveLocFraction As New MultilevelBomInstruction(sOperatorTiltArmLocOneFraction, CStr(dHardwareLockKit))
                         oInstructioLockdriveLocFraction.Value = GeneralMath.ConvertDecimalToFraction(dHardwareLockKit, 0.0625, GeneralMath.RoundDirection.Nearest) & """"
                         oMLB.Instructions.Add(oInstructioLockdriveLocFraction)
@@ -1214,6 +1214,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                 Dim sWindowPartClass As String = ""
                 ' Only parts tagged with this window's location ID are moved. Each mull post ends
                 ' up with one hardware group per window that put hardware on it.
+                If Not oMasterFrame Is Nothing Then
                 For Each oMLBMull As CommonLibrary.MultilevelBom In oMasterFrame
 
                     ' One assembly is made per child of the master frame, named with this window's
@@ -1266,6 +1267,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                         Next
                     End If
                 Next
+                End If
             End If
 
             ' Every child of the unit whose name contains Sash gets its own set of sash hardware;
