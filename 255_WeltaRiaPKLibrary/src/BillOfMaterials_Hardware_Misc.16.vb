@@ -108,6 +108,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc : Inherits VSAPKLibrary
                                         Dim arrCoilPN() As String = Split(SelectedBalance, "/")
                                         For Each Coil_WindDir As String In arrCoilPN
                                             PartText = ""
+                                            PartNum = ""
                                             ' Orientation and sash together choose the coil
                                             ' text. Any other combination leaves the text empty.
                                             If orientation = "LeftSide" And oCoil.SubUnitName = "Upper Glass" Then
@@ -257,7 +258,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc : Inherits VSAPKLibrary
                 LowerGlassHeightDecimal = oCoil.Height
             End If
         Next
-        If SashSplitType Is Nothing AndAlso SashSplitType = "" Then Exit Sub
+        If SashSplitType Is Nothing OrElse SashSplitType = "" Then Exit Sub
         ' Without a "Custom Sash Split" dimension, the value stays 0.
         If Not oWindow.Dimensions.Item("Custom Sash Split") Is Nothing Then customSplitPositionDecimal = oWindow.Dimensions.Item("Custom Sash Split").Value
         For Each header As MultilevelBom In oAssembly
@@ -295,7 +296,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc : Inherits VSAPKLibrary
             ReverseCottageSplit50_4 = True
         End If
         ' A custom split of exactly 50 sets neither custom flag.
-        If customSplitPositionDecimal < 50 Then
+        If customSplitPositionDecimal > 0 AndAlso customSplitPositionDecimal < 50 Then
             CustomSplit50Below = True
         End If
         If customSplitPositionDecimal > 50 Then
@@ -400,7 +401,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc : Inherits VSAPKLibrary
                 End If
             End If
         End If
-        CoilBottomSashLocation = CSng(numberOfCoilsTop / 2)
+        CoilBottomSashLocation = CSng(numberOfCoilsBottom / 2)
         CoilTopSashLocation = CSng(numberOfCoilsTop / 2)
         ' The coil count is halved before the lookup. Two matching parts give step 1 and eight
         ' give step 4, which adds 3 x 1.5 = 4.5. A halved value outside 1 to 4, such as 0 or
