@@ -91,11 +91,10 @@ Partial Public Class BillOfMaterials_Hardware_Misc
 
         Dim FrameScrewColor As String = ""
 
-        ' Select Case takes the first matching Case, so "Silver | Cloud" gets "3". A key not
-        ' listed leaves the suffix empty, and the instance strings below then carry only their
-        ' prefix.
+        ' A key not listed leaves the suffix empty, and the instance strings below then carry
+        ' only their prefix.
         Select Case TotalMembers
-            Case "Cloud", "Silver | Cloud", "Moondance | Cloud"
+            Case "Cloud", "Moondance | Cloud"
                 FrameScrewColor = "3"
             Case "Midnight | Cloud"
                 FrameScrewColor = "3M0"
@@ -255,7 +254,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                 End If
 
                                 NewDescription = BOM_CreatePartDescription(PartType, "", "", sOrientation, False)
-                                CreatePartByLookup(tempBomAssem, "Weatherstripping", InstanceString, InstanceString, NewDescription, 1, "", PartType, BOMFolder, oPanelInstructions, Nothing)
+                                CreatePartByLookup(tempBomAssem, "Weatherstripping", InstanceString, InstanceString, NewDescription, faQty, "", PartType, BOMFolder, oPanelInstructions, Nothing)
                                 'Gasket
                                 If sOrientation = "Head" Then
                                     PartType = "Head Gasket"
