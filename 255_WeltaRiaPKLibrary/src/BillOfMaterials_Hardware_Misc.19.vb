@@ -1075,7 +1075,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                     End Select
                             End Select
                         End If
-                    ElseIf strHardware.Contains("Multi-Point Lock w/o Keyed Cylinder") Then
+                    ElseIf strHardware.Contains("Multi-Point Lock w/o Keyed Cylinder") And Not strHardware.Contains("Pre-#404") Then
                         Select Case strVintageESPlate
                             Case "Arch Top"
                                 Select Case strHardwareFinish
