@@ -33,7 +33,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
             Next
 
             'If iFrameIndex = 0 then there are no fram members for the unit and the common frame and the unit become separated (should just be 1 unit) 
-            If FrameGroups(iFrameIndex - 1) IsNot Nothing AndAlso FrameGroups(iFrameIndex - 1).WIDs(0) IsNot Nothing AndAlso FrameGroups(iFrameIndex - 1).WIDs(0).MultiLevelBOM IsNot Nothing AndAlso FrameGroups(iFrameIndex - 1).WIDs(0).MultiLevelBOM.Count > 0 Then
+            If iFrameIndex > 0 AndAlso FrameGroups(iFrameIndex - 1) IsNot Nothing AndAlso FrameGroups(iFrameIndex - 1).WIDs(0) IsNot Nothing AndAlso FrameGroups(iFrameIndex - 1).WIDs(0).MultiLevelBOM IsNot Nothing AndAlso FrameGroups(iFrameIndex - 1).WIDs(0).MultiLevelBOM.Count > 0 Then
                 ' The shared frame is taken from the first BOM of the group's first window, so
                 ' every unit in the group adds its hardware to that one window's Frame.
                 Dim FrameMLB As MultilevelBom = FrameGroups(iFrameIndex - 1).WIDs(0).MultiLevelBOM(0)

@@ -893,7 +893,7 @@ Partial Public Class BillOfMaterials
 					Next
 				Next
 
-				If cFrameGroups(iFrameIndex - 1) Is Nothing OrElse cFrameGroups(iFrameIndex - 1).WIDs(0) Is Nothing OrElse cFrameGroups(iFrameIndex - 1).WIDs(0).MultiLevelBOM Is Nothing OrElse cFrameGroups(iFrameIndex - 1).WIDs(0).MultiLevelBOM.Count <= 0 Then Continue For
+				If iFrameIndex = 0 OrElse cFrameGroups(iFrameIndex - 1) Is Nothing OrElse cFrameGroups(iFrameIndex - 1).WIDs(0) Is Nothing OrElse cFrameGroups(iFrameIndex - 1).WIDs(0).MultiLevelBOM Is Nothing OrElse cFrameGroups(iFrameIndex - 1).WIDs(0).MultiLevelBOM.Count <= 0 Then Continue For
 
 				UnitBOM.Add(Assembly)
 
