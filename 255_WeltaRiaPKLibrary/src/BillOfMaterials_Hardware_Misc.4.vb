@@ -360,11 +360,11 @@ Partial Public Class BillOfMaterials_Hardware_Misc
         If Not q Is Nothing AndAlso q.Visible = True Then
           Dim strValue As String = ""
           Select Case q.QuestionType
-            ' For these question types the instruction value is the question's own backend name,
+            ' For these question types the instruction value is the selected answer's backend name,
             ' added only when a visible answer is selected.
             Case QuestionTypes.DropDownList, QuestionTypes.CheckBox
               If Not q.CurrentAnswer Is Nothing AndAlso q.CurrentAnswer.Visible = True Then
-                strValue = q.BackendName
+                strValue = q.CurrentAnswerBackendName
               End If
             Case QuestionTypes.NumericInteger
               ' Zero gives "0", which is not empty, so numeric questions are always recorded.
