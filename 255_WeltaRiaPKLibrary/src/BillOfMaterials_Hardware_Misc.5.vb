@@ -1103,7 +1103,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
 
                                     If basDoorHardware = "Multi-Point Lock" Then
 
-                                        OutputInstructionList.Add(New TormeVex.MultilevelBomInstruction("Applied To", StileDescriptionmisc))
+                                        If PartDescriptionBackset = "35 mm" Or PartDescriptionBackset = "45 mm" Or PartDescriptionBackset = "60 mm" Then OutputInstructionList.Add(New TormeVex.MultilevelBomInstruction("Applied To", StileDescriptionmisc))
 
                                         Select Case PartDescriptionBackset
                                             Case "35 mm"
@@ -1116,7 +1116,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                     End If
                                     If basDoorHardware = "Single-Point Lock" Then
 
-                                        OutputInstructionList.Add(New TormeVex.MultilevelBomInstruction("Applied To", StileDescriptionmisc))
+                                        If PartDescriptionBackset = "35 mm" Or PartDescriptionBackset = "45 mm" Or PartDescriptionBackset = "60 mm" Then OutputInstructionList.Add(New TormeVex.MultilevelBomInstruction("Applied To", StileDescriptionmisc))
 
                                         Select Case PartDescriptionBackset
                                             Case "35 mm"
@@ -1179,14 +1179,14 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                         ' Prep, boring and mortise instructions go on the stile
                                         ' part found by description in the loop above, not on the
                                         ' panel.
-                                        hwMagicMultilevelPart.Instructions.Add(New TormeVex.MultilevelBomInstruction("Boring", basBoring))
+                                        If hwMagicMultilevelPart IsNot Nothing Then hwMagicMultilevelPart.Instructions.Add(New TormeVex.MultilevelBomInstruction("Boring", basBoring))
                                     End If
                                     CreatePartInstructionsFromCustomQuestionList(hwMagicMultilevelPart, basCustomQuestionList6)
 
 
                                     'Mortise
                                     If Not basMortise = "" Then
-                                        hwMagicMultilevelPart.Instructions.Add(New TormeVex.MultilevelBomInstruction("Mortise", basMortise))
+                                        If hwMagicMultilevelPart IsNot Nothing Then hwMagicMultilevelPart.Instructions.Add(New TormeVex.MultilevelBomInstruction("Mortise", basMortise))
                                     End If
                                     CreatePartInstructionsFromCustomQuestionList(hwMagicMultilevelPart, basCustomQuestionList3)
                                 End If
@@ -2085,7 +2085,7 @@ Partial Public Class BillOfMaterials_Hardware_Misc
             'Install Instructions
             PartNumberLong = "Folding Door Install Instructions"
             OutputInstructionList.Add(New TormeVex.MultilevelBomInstruction("Applied To (Assembly Name)", "Frame"))
-            CreatePartByLookup(qgAccessory, "", "", "Install Instructions", PartNumberLong, 1, "", "Install Instructions", basUnitSequence, Nothing, Nothing)
+            CreatePartByLookup(qgAccessory, "", "", "Install Instructions", PartNumberLong, 1, "", "Install Instructions", basUnitSequence, OutputInstructionList, Nothing)
         End If
 
 
