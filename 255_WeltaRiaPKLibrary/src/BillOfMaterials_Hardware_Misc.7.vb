@@ -263,7 +263,6 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                 mblInstructions.Add(New MultilevelBomInstruction("Loose Handle", "Yes"))
                                 mblInstructions.Add(New MultilevelBomInstruction("Applied To", oBom.Name))
                                 mblInstructions.Add(New MultilevelBomInstruction("Applied To (Assembly Name)", oBom.Name))
-                                mblInstructions.Add(New MultilevelBomInstruction("Keyed Alike", strKeyedAlike))
                                 CreatePartByLookup(oBom, "Hardware", "BHDGP", strPartNumber, strPartName, 1, strHardwareColor, "Handle Set", strProductSequenceCodeFrame, mblInstructions, QL_CustomHardwareColor)
                             ElseIf (strDoorHandleType = "Lever w/o Keyed Cylinder" Or strDoorHandleType = "Lever w/ Keyed Cylinder") Then
                                 strPartName = "Handle Set Lever Dummy " & strHardwareColor
@@ -789,13 +788,13 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                     End If
 
                     'Add Sash Stops
-                    If Not oBOMAccPack Is Nothing AndAlso (intPanelSash = IRPanel Or intPanelSash = ILPanel And strDoorHandleType.Contains("Lever")) Then
+                    If Not oBOMAccPack Is Nothing AndAlso ((intPanelSash = IRPanel Or intPanelSash = ILPanel) And strDoorHandleType.Contains("Lever")) Then
                         ' Two stops and four screws go in per qualifying panel. Both are added to
                         ' the accessory pack, tied to the panel by the Applied To pairs.
                         fkRollerQty = 2
                         mblInstructions.Add(New MultilevelBomInstruction("Applied To", oBom.Name))
                         mblInstructions.Add(New MultilevelBomInstruction("Applied To (Assembly Name)", oBom.Name))
-                        CreatePartByLookup(oBOMAccPack, "Hardware", "", "MadeToOrderSashStopMSDoor", "Sash Stop", fkRollerQty, "", "Sash Stop", strProductSequenceCodeFrame, Nothing, Nothing)
+                        CreatePartByLookup(oBOMAccPack, "Hardware", "", "MadeToOrderSashStopMSDoor", "Sash Stop", fkRollerQty, "", "Sash Stop", strProductSequenceCodeFrame, mblInstructions, Nothing)
                         fkRollerQty = 4
                         mblInstructions.Add(New MultilevelBomInstruction("Applied To", "Sash Stop"))
                         mblInstructions.Add(New MultilevelBomInstruction("Applied To (Assembly Name)", oBom.Name))
