@@ -174,16 +174,16 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                                         dFSMW = 2.5
                                                         Dim dropSquareOut As Single
                                                         Dim dL As Single = 0
-                                                        If oSeg.Orientation = Orientation.BottomSide Then
+                                                        If oSeg.Orientation = Orientation.LeftSide Then
                                                             For Each oSeg1 As CompSegment In oSegs
-                                                                If oSeg1.Orientation = Orientation.TopSide Then
+                                                                If oSeg1.Orientation = Orientation.RightSide Then
                                                                     dL = oSeg1.CompLength
                                                                     Exit For
                                                                 End If
                                                             Next
-                                                        ElseIf oSeg.Orientation = Orientation.TopSide Then
+                                                        ElseIf oSeg.Orientation = Orientation.RightSide Then
                                                             For Each oSeg2 As CompSegment In oSegs
-                                                                If oSeg2.Orientation = Orientation.BottomSide Then
+                                                                If oSeg2.Orientation = Orientation.LeftSide Then
                                                                     dL = oSeg2.CompLength
                                                                     Exit For
                                                                 End If
