@@ -139,15 +139,15 @@ Partial Public Class BillOfMaterials_Hardware_Misc
             Select Case strHrdwrColor
                 Case "Natural Brass"
                     CreatePartByLookup(oScreen, "Hardware", "", _
-                                        "5149520", "Strike", quantity, _
+                                        "5149520", "Hinge", quantity, _
                                         "", "Hinge", strSeqCode, oMLBList, Nothing)
                 Case "Oil Rubbed"
                     CreatePartByLookup(oScreen, "Hardware", "", _
-                                        "5149880", "Strike", quantity, _
+                                        "5149880", "Hinge", quantity, _
                                         "", "Hinge", strSeqCode, oMLBList, Nothing)
                 Case "Satin Nickel"
                     CreatePartByLookup(oScreen, "Hardware", "", _
-                                        "5149960", "Strike", quantity, _
+                                        "5149960", "Hinge", quantity, _
                                         "", "Hinge", strSeqCode, oMLBList, Nothing)
             End Select
         End If
