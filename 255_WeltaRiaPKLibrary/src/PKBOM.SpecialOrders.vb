@@ -393,7 +393,6 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                                     AssemblyInstructionValue &= " Balance Top Sash LH"
                                                 ElseIf orientation = "RightSide" Then
                                                     AssemblyInstructionValue &= " Balance Top Sash RH"
-                                                    BalanceMLBInstructionsList.Add(New CommonLibrary.MultilevelBomInstruction("Component Part Name", AssemblyInstructionValue))
                                                 End If
                                                 ' Group 401 is used for weights over 100 or up to
                                                 ' 80. Only weights above 80 and up to 100 use group
@@ -406,6 +405,9 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                                     intLabelNumber = "400"
                                                 End If
                                             Next
+                                            If orientation = "RightSide" Then
+                                                BalanceMLBInstructionsList.Add(New CommonLibrary.MultilevelBomInstruction("Component Part Name", AssemblyInstructionValue))
+                                            End If
                                         ElseIf sashWindow.SubUnitName = "Lower Glass" Then
                                             BalanceCallOutBot2 = "UL"
                                             BalanceCallOutBot2 &= resultLengthCutNewSash
@@ -423,7 +425,6 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                                     AssemblyInstructionValue &= " Balance Bottom Sash LH"
                                                 ElseIf orientation = "RightSide" Then
                                                     AssemblyInstructionValue &= " Balance Bottom Sash RH"
-                                                    BalanceMLBInstructionsList.Add(New CommonLibrary.MultilevelBomInstruction("Component Part Name", AssemblyInstructionValue))
                                                 End If
                                                 If balanceLength > 100 Then
                                                     intLabelNumber = "401"
@@ -433,6 +434,9 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                                                     intLabelNumber = "400"
                                                 End If
                                             Next
+                                            If orientation = "RightSide" Then
+                                                BalanceMLBInstructionsList.Add(New CommonLibrary.MultilevelBomInstruction("Component Part Name", AssemblyInstructionValue))
+                                            End If
                                         End If
 
                                         Dim intCounterWeightNumber As String
