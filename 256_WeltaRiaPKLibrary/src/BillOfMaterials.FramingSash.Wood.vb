@@ -241,10 +241,11 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             For Each oDsRow As DataRow In oDsLengthCharacters.Rows
                                 If Not oDsRow Is Nothing Then
                                     Dim sLengthCharacterValue As String = oDsRow.Item("Attr3")
-                                    ' Of the rows whose Attr3 is below both the cut length and
-                                    ' 999, the last one in row order sets the foot character.
-                                    If CType(sLengthCharacterValue, Single) < sCutLength And CType(sLengthCharacterValue, Single) < sWholeFoot Then
+                                    ' Of the rows whose Attr3 is below the cut length, the one
+                                    ' with the largest Attr3 sets the foot character.
+                                    If CType(sLengthCharacterValue, Single) < sCutLength And (sWholeFoot = 999 OrElse CType(sLengthCharacterValue, Single) > sWholeFoot) Then
                                         strFootCharacter = oDsRow.Item("AttrValue")
+                                        sWholeFoot = CType(sLengthCharacterValue, Single)
                                     End If
                                 End If
                             Next
@@ -255,7 +256,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                                 strWholeFootCharacter = strFootCharacter & strTemp
                             End If
                         Else
-                            strWholeFootCharacter = oArr1(0)
+                            strWholeFootCharacter = CStr(oArr1(0)).PadLeft(2, "0"c)
                         End If
 
                         ' A whole-inch length has no fraction part, so the sixty-fourths stay
