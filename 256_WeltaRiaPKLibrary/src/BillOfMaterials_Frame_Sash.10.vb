@@ -240,7 +240,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
 
             'End of code to find negotiated mull orientation
-            Select Case lcmMull.SelectedMullOption.BackendName
+            Select Case strMullConnectionType
                 ' Only these two option names add parts. Any other option leaves this mull's BOM
                 ' with instructions only.
                 Case "Integral Mull", "Integral Mull - Reinforced"
@@ -363,8 +363,6 @@ Partial Public Class BillOfMaterials_Frame_Sash
                         oMullReinforcementCoverBom.Parts.Add(oPart)
                         AddNewAssembyInstruction(oMullReinforcementCoverBom, "Unit Location ID", lcmMull.VisualIndicator)
                         oMullBom.Add(oMullReinforcementCoverBom)
-
-                        lcoMullPart.Add(oPart)
 
                         oPart = New MultilevelBomPart("253157", 1)
 
