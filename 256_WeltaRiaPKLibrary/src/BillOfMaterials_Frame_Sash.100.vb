@@ -579,7 +579,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                         oInstructionList.Add(New MultilevelBomInstruction("Cut Length", "" & fLength))
                         oInstructionList.Add(New MultilevelBomInstruction("Quantity", "" & fQuantity))
                         oInstructionList.Add(New MultilevelBomInstruction("Orientation", sPartType))
-                        CreatePartByLookup(oAssembly, "Vinyl Extrusion", sLetterDesignation, sLetterDesignation, sDescription, fQuantity, sSashColorForWood, sFinite, sProductSequenceCode, oInstructionList, Nothing)
+                        CreatePartByLookup(oAssembly, "Vinyl Extrusion", sLetterDesignation, sLetterDesignation, sDescription, fQuantity, sSashFinish, sFinite, sProductSequenceCode, oInstructionList, Nothing)
                         If sComponentPartType = "" Then sComponentPartType = GetQuestionCurrentBackEndValue(oCommon.Windows(0), "Unit", "Replacement Component Part Type", True)
                         If sComponentPartType = "Glazing Bead" AndAlso sSubUnitType = "Left" Then
                             oGlazingBeadRequiredInstLine = oAssembly.Parts(oAssembly.Parts.Count - 1)
@@ -595,7 +595,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                         oInstructionList.Add(New MultilevelBomInstruction("Cut Length", "" & fLength))
                         oInstructionList.Add(New MultilevelBomInstruction("Quantity", "" & fQuantity))
                         oInstructionList.Add(New MultilevelBomInstruction("Orientation", sPartType))
-                        CreatePartByLookup(oAssembly, "Vinyl Extrusion", sLetterDesignation, sLetterDesignation, sDescription, fQuantity, sSashColorForWood, sFinite, sProductSequenceCode, oInstructionList, Nothing)
+                        CreatePartByLookup(oAssembly, "Vinyl Extrusion", sLetterDesignation, sLetterDesignation, sDescription, fQuantity, sSashFinish, sFinite, sProductSequenceCode, oInstructionList, Nothing)
                         If sComponentPartType = "" Then sComponentPartType = GetQuestionCurrentBackEndValue(oCommon.Windows(0), "Unit", "Replacement Component Part Type", True)
                         If sComponentPartType = "Glazing Bead" AndAlso sSubUnitType = "Left" Then
                             oGlazingBeadRequiredInstLine = oAssembly.Parts(oAssembly.Parts.Count - 1)
@@ -606,10 +606,11 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     ElseIf sPartOrientation = "LeftSide" Then
 
                     End If
+                End If
 
-                    ' Shims are added inside the per-segment loop and, for the left sash, only
-                    ' under the plain Glastra branch. Head, sill and two sides give four lines of
-                    ' quantity 8, which is 32 shims.
+                    ' Shims are added inside the per-segment loop and, for the left sash, after
+                    ' the model test, so every model gets them. Head, sill and two sides give four
+                    ' lines of quantity 8, which is 32 shims.
                     sFinite = "Glass Shim"
                     sLetterDesignation = "BDHMW"
                     sDescription = BOM_CreatePartDescription(sFinite, "", "", "", False)
@@ -622,7 +623,6 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     oInstructionList.Add(New MultilevelBomInstruction("Cut Length", "" & fLength))
                     oInstructionList.Add(New MultilevelBomInstruction("Quantity", "" & fQuantity))
                     CreatePartByLookup(oAssembly, "Vinyl Component", sLetterDesignation, "1100000241", sDescription, fQuantity, "", sFinite, sProductSequenceCode, oInstructionList, Nothing)
-                End If
                 If sPartOrientation = "RightSide" Then
                 End If
 
