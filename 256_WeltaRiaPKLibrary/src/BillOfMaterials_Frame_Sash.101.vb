@@ -253,7 +253,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
             If oAssembly.Name = "Sash - Left" Then
                 ' "Glastra/Wood" must be tested before "Glastra", because "Glastra" also matches
                 ' wood models. A model that matches neither adds no left-sash parts beyond its
-                ' rail or stile.
+                ' rail or stile and the glass shims.
                 If sModel.Contains("Glastra/Wood") Then ' wood parts
                     If sOrientation = "RightSide" Then
                         ' Meeting side of the left sash. AF or three-panel windows get the
@@ -603,7 +603,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                         oinstList.Add(New MultilevelBomInstruction("Cut Length", CStr(nLength)))
                         oinstList.Add(New MultilevelBomInstruction("Quantity", CStr(m_Quantity)))
                         oinstList.Add(New MultilevelBomInstruction("Orientation", orientationh))
-                        CreatePartByLookup(oAssembly, "Vinyl Extrusion", m_Part, m_Part, m_SubCategory, m_Quantity, sExtrusionColorFront, pDesc, sCommand, oinstList)
+                        CreatePartByLookup(oAssembly, "Vinyl Extrusion", m_Part, m_Part, m_SubCategory, m_Quantity, sExtrusionColorFrame, pDesc, sCommand, oinstList)
 
                         If sUnitSubunitQuestion2 = "" Then
                             sUnitSubunitQuestion2 = GetQuestionCurrentBackEndValue(oVSACommon.Windows.Item(0), "Unit", "Replacement Component Part Type")
@@ -627,7 +627,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                         oinstList.Add(New MultilevelBomInstruction("Cut Length", CStr(nLength)))
                         oinstList.Add(New MultilevelBomInstruction("Quantity", CStr(m_Quantity)))
                         oinstList.Add(New MultilevelBomInstruction("Orientation", orientationh))
-                        CreatePartByLookup(oAssembly, "Vinyl Extrusion", m_Part, m_Part, m_SubCategory, m_Quantity, sExtrusionColorFront, pDesc, sCommand, oinstList)
+                        CreatePartByLookup(oAssembly, "Vinyl Extrusion", m_Part, m_Part, m_SubCategory, m_Quantity, sExtrusionColorFrame, pDesc, sCommand, oinstList)
 
                         If sUnitSubunitQuestion2 = "" Then
                             sUnitSubunitQuestion2 = GetQuestionCurrentBackEndValue(oVSACommon.Windows.Item(0), "Unit", "Replacement Component Part Type")
@@ -639,6 +639,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             End If
                         End If
                     End If
+                End If
 
                     pDesc = "Glass Shim"
                     m_Part = "BDHMW"
@@ -646,9 +647,9 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
 
                     ' Fixed 4.0 length and quantity 8, repeated for each segment because the shim
-                    ' sits outside the orientation tests. With four segments the left vinyl sash
-                    ' gets four shim parts of quantity 8. This sits inside the vinyl branch, so a
-                    ' wood left sash adds no shim here.
+                    ' sits outside the orientation tests. With four segments the left sash
+                    ' gets four shim parts of quantity 8. This sits outside the model test, so
+                    ' left sashes get shims for any model.
                     nLength = 4.0
                     m_Quantity = 8.0
 
@@ -656,7 +657,6 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     oinstList.Add(New MultilevelBomInstruction("Cut Length", CStr(nLength)))
                     oinstList.Add(New MultilevelBomInstruction("Quantity", CStr(m_Quantity)))
                     CreatePartByLookup(oAssembly, "Vinyl Component", m_Part, "1100000241", m_SubCategory, m_Quantity, "", pDesc, sCommand, oinstList)
-                End If
             ElseIf oAssembly.Name = "Sash - Right" Then
 
                 ' The right sash mirrors the left. "Glastra/Wood" must again be tested before
