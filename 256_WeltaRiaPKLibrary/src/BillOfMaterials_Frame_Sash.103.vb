@@ -239,7 +239,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             ' Example: width 72, AF gives 72 / 2 + 0.438 = 36.438. Other hinging
                             ' codes keep the head frame length from above.
                             sngCutLen = (sngUnitWidth / 2) + 0.438
-                        Case "AFFL", "FFAR"
+                        Case "AFFL", "FFAR", "AFFR", "FFAL"
                             sngCutLen = ((sngUnitWidth * 2) / 3) + 0.875
                         Case "FAFL", "FAFR"
                             sngCutLen = (sngUnitWidth / 3) + 0.125
@@ -375,7 +375,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             insListSegs.Add(New CommonLibrary.MultilevelBomInstruction("Color", "Cloud"))
 
                             strDescription = BOM_CreatePartDescription(strextrusion, "", "", strSeg, False)
-                            CreatePartByLookup(oAssembly, "Vinyl Extrusion", strPartNumber, strPartNumber, strDescription, sngInstEndCutFrame, strFrameExtColor, strExtrusion, strProductSequence, insListSegs, Nothing)
+                            CreatePartByLookup(oAssembly, "Vinyl Extrusion", strPartNumber, strPartNumber, strDescription, sngInstEndCutFrame, "Cloud", strExtrusion, strProductSequence, insListSegs, Nothing)
 
                         End If
 
