@@ -859,7 +859,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                                 oInstructionListGlass.Add(New MultilevelBomInstruction("Cut Length", dWeatherstripLength))
                                 sCompDescr = CSSharedFunctions.BOM_CreatePartDescription(sName, "", sStileColor, oSegment.Orientation.ToString, False)
-                                CreatePartByLookup(oAssembly, "Vinyl Extrusion", sNewPartNum, sNewPartNum, sCompDescr, 1, sStileColor, sName, compStyle, oInstructionListGlass, Nothing)
+                                CreatePartByLookup(oAssembly, "Aluminum Extrusion", sNewPartNum, sNewPartNum, sCompDescr, 1, sStileColor, sName, compStyle, oInstructionListGlass, Nothing)
                             Else
                                 sName = "Fixed Interlock"
                                 sNewPartNum = "MW069"
@@ -978,7 +978,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                 ElseIf oAssembly.Name = "Panel 4" Then
                     'Here we have the fixed panel for teutonic type unit
-                    If bIsFourWide Then
+                    If bIsFourWide AndAlso oSegment.Orientation.ToString = "LeftSide" Then
 
                         sName = "Fixed Interlock"
                         sNewPartNum = "619745" & sColorSuffix
@@ -1059,6 +1059,8 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     sPartNum = sNewPartNum & "3"
                 ElseIf sPartNumColor.Contains("Sahara") Then
                     sPartNum = sNewPartNum & "6"
+                Else
+                    sPartNum = sNewPartNum
                 End If
 
                 CreatePartByLookup(oAssembly, "Vinyl Extrusion", sNewPartNum, sPartNum, sCompDescr, 1, "", sName, compStyle, oInstructionListGlass, Nothing)
