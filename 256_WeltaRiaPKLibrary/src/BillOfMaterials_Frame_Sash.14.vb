@@ -234,7 +234,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     oCompInstructionList.Add(New MultilevelBomInstruction("Exterior Species", strExteriorSpeciesMilenix))
                     oCompInstructionList.Add(New MultilevelBomInstruction("Color", strExteriorColorFinishDescription))
                     oCompInstructionList.Add(New MultilevelBomInstruction("Parent Assembly", "Frame"))
-                    CreatePartsWithDimensions("Frame Nosing Clad-Pro Left Side", "2715", "RightSide", 0.9375, -1.28125, 0.9375, 0, 0.9375, "Miter", "LapSillThrough", "Frame Nosing Clad-Pro", oWindow, oAssembly, oCompInstructionList)
+                    CreatePartsWithDimensions("Frame Nosing Clad-Pro Right Side", "2715", "RightSide", 0.9375, -1.28125, 0.9375, 0, 0.9375, "Miter", "LapSillThrough", "Frame Nosing Clad-Pro", oWindow, oAssembly, oCompInstructionList)
                 End If
             Else
                 oCompInstructionList.Add(New MultilevelBomInstruction("Part Class", "Wood Part"))
@@ -267,7 +267,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     oCompInstructionList.Add(New MultilevelBomInstruction("Exterior Species", strExteriorSpeciesMilenix))
                     oCompInstructionList.Add(New MultilevelBomInstruction("Color", strExteriorColorFinishDescription))
                     oCompInstructionList.Add(New MultilevelBomInstruction("Parent Assembly", "Frame"))
-                    CreatePartsWithDimensions("Frame Nosing Clad-Pro Left Side", "2715", "RightSide", 0.9375, 0, 0.9375, 0, 0.9375, "Miter", "LapSillThrough", "Frame Nosing Clad-Pro", oWindow, oAssembly, oCompInstructionList)
+                    CreatePartsWithDimensions("Frame Nosing Clad-Pro Right Side", "2715", "RightSide", 0.9375, 0, 0.9375, 0, 0.9375, "Miter", "LapSillThrough", "Frame Nosing Clad-Pro", oWindow, oAssembly, oCompInstructionList)
                 End If
             End If
         Else
@@ -1046,7 +1046,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             oInstructionList.Add(New CommonLibrary.MultilevelBomInstruction("Cut Length", intVertOnHead))
                             oInstructionList.Add(New CommonLibrary.MultilevelBomInstruction("Profile", strPartNumber))
                             oInstructionList.Add(New CommonLibrary.MultilevelBomInstruction("Parent Assembly", "Frame"))
-                            oInstructionList.Add(New CommonLibrary.MultilevelBomInstruction("Part Orientation", strSashFrameInstallContext))
+                            oInstructionList.Add(New CommonLibrary.MultilevelBomInstruction("Part Orientation", strPartOrientation))
                             oInstructionList.Add(New CommonLibrary.MultilevelBomInstruction("Species", strInteriorSpeciesMilenix))
                             strDescription_sash = BOM_CreatePartDescription(strSearchCriteria_sash, strInteriorSpeciesMilenix, strInteriorSpeciesDescription, strOrientationCurr_sash, False)
                             ' The filler cover is created as a Wood Part and carries the interior
