@@ -216,7 +216,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                         oInstructionList.Add(New MultilevelBomInstruction("Exterior Species", "-"))
                         oInstructionList.Add(New MultilevelBomInstruction("Color", color2))
                         CreatePartsWithDimensions("Weep Sill Threshold 2 1/4"" " & FourSegments, "2598", "Sill", 0.875, 2.25, -1.0625, 0, -1.0625, "LapSideThrough", "LapSideThrough",
-                                                  "Weep Sill Threshold" & FourSegments, oWindow, oAssembly, oInstructionList)
+                                                  "Weep Sill Threshold " & FourSegments, oWindow, oAssembly, oInstructionList)
 
                     End If
                     ' Both extension-jamb locations take the pocket offsets at each end, unlike
