@@ -1091,9 +1091,9 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             If bIsApprovedSidelite = True Then
                                 dCutLength_Interlock = dSidelitePocketWidth + 0.65625
                             End If
-                            ' The weatherstrip quantity is the cut length divided by 144. Example:
-                            ' 35.9375 / 144 ≈ 0.2496. The Quantity instruction still says 2.
-                            dTempSingle = dCutLength_Interlock / 144
+                            ' The weatherstrip quantity is the cut length divided by 144, doubled
+                            ' to match the Quantity instruction of 2. Example: 35.9375 / 144 × 2 ≈ 0.4991.
+                            dTempSingle = dCutLength_Interlock / 144 * 2
                             sKitString_Temp = sProductSequenceCode_Vinyl
                             ' Rustic vinyl uses the Black kit string for this weatherstrip only.
                             If sProductSequenceCode_Vinyl = "Rustic" Then
@@ -1384,8 +1384,9 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             CreatePartByLookup(oPanelAssembly, "Weatherstrip", sPartNumber, sPartNumberHolder, "Sill Weatherstrip", dCutLength_Interlock_PartSize, "", "Sill Weatherstrip", sProductSequenceCode_Sash, oPartInstructions)
 
                             sPartNumber = "B5246" '' sill Weatherstrip
+                            sPartNumberHolder = sPartNumber
                             ' Black and Rustic share a part number. A color that is none of these
-                            ' keeps the part number set for the bumper above.
+                            ' uses the profile as the part number.
                             If sProductSequenceCode_Vinyl = "Beige" Then
                                 sPartNumberHolder = "5160930"
                             ElseIf sProductSequenceCode_Vinyl = "Black" Or sProductSequenceCode_Vinyl = "Rustic" Then
@@ -1510,6 +1511,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                             '' sill 3/8 weatherstrip
                             sPartNumber = "B5246"
+                            sPartNumberHolder = sPartNumber
                             If sProductSequenceCode_Vinyl = "Beige" Then
                                 sPartNumberHolder = "5160930"
                             ElseIf sProductSequenceCode_Vinyl = "Black" Or sProductSequenceCode_Vinyl = "Rustic" Then
@@ -1635,13 +1637,13 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             If (sFinishTypes.Contains("70% Fluoropolymer")) Or (sFinishTypes = "Anodized") Then
                                 AddNewPartInstruction(oPartLine, "Finish Type", sFinishTypes)
                             End If
-                            ' Color code, abbreviation, QA color, finish and part class are only
-                            ' added when the color is not primed.
+                            ' Color code, abbreviation, QA color, finish (when none is set yet) and
+                            ' part class are only added when the color is not primed.
                             If sColor <> "Primed" Then
                                 AddNewPartInstruction(oPartLine, "Milenix Color Code", sColorCode_MarginCover)
                                 AddNewPartInstruction(oPartLine, "Color Abbreviation", sColorAbbreviation_MarginCover)
                                 AddNewPartInstruction(oPartLine, "Color_QA", sColor_QA_MarginCover)
-                                AddNewPartInstruction(oPartLine, "Finish Type", sFinish_MarginCover)
+                                If oPartLine.Instructions("Finish Type") Is Nothing Then AddNewPartInstruction(oPartLine, "Finish Type", sFinish_MarginCover)
                                 AddNewPartInstruction(oPartLine, "Part Class", "Aluminum Extrusion")
                             End If
                         End If
