@@ -413,7 +413,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             Case SubUnitTypes.Rail
                                 ' Only Rail and Stile set dProfileWidth. It is 23/32 less than the
                                 ' slab width here, for example 36 gives 35.28125. For all other
-                                ' member types it stays 0.0 when used as the B5068 cut length.
+                                ' member types it stays 0.0 and no B5068 is added for them.
                                 dProfileWidth = oSubUnit.Width - 0.71875
                                 If oAdditionalSlabSubUnit.SubUnitName = "Head Rail" Then
                                     ' Contains("S") is true for both "S" and "SS" and false for
@@ -635,13 +635,15 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             oPanelAssembly.Parts.Add(oPanelPart)
                         End If
 
-                        ' Every member that reaches this point gets a B5068 panel weatherstrip,
+                        ' Every rail and stile that reaches this point gets a B5068 panel weatherstrip,
                         ' whether or not its part was kept above.
-                        oInstructionList.Add(New MultilevelBomInstruction("Profile", "B5068"))
-                        oInstructionList.Add(New MultilevelBomInstruction("Cut Length", dProfileWidth))
-                        oInstructionList.Add(New MultilevelBomInstruction("Cut Angle 1", 45))
-                        oInstructionList.Add(New MultilevelBomInstruction("Cut Angle 2", 45))
-                        CreatePartByLookup(oPanelAssembly, "Weatherstrip", "B5068", "B5068", "Panel Weatherstrip", 1, "", "Panel Weatherstrip", sProductSequenceCode, oInstructionList, Nothing)
+                        If dProfileWidth > 0.0 Then
+                            oInstructionList.Add(New MultilevelBomInstruction("Profile", "B5068"))
+                            oInstructionList.Add(New MultilevelBomInstruction("Cut Length", dProfileWidth))
+                            oInstructionList.Add(New MultilevelBomInstruction("Cut Angle 1", 45))
+                            oInstructionList.Add(New MultilevelBomInstruction("Cut Angle 2", 45))
+                            CreatePartByLookup(oPanelAssembly, "Weatherstrip", "B5068", "B5068", "Panel Weatherstrip", 1, "", "Panel Weatherstrip", sProductSequenceCode, oInstructionList, Nothing)
+                        End If
 
                         '============================================================================
                         ' Exterior head rail cap
@@ -664,6 +666,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                                 '==================================================================
                                 ' Astragal AR/AL hung doors.
                                 '==================================================================
+                                sProfileId = ""
                                 If (sAstragalArchitecturalDetailPackage) = "Traditional" Then
                                     sProfileId = "7107"
                                 ElseIf (sAstragalArchitecturalDetailPackage) = "Cosmopolitan" Then
@@ -678,7 +681,6 @@ Partial Public Class BillOfMaterials_Frame_Sash
                                 '=================================================================================
                                 '  Astragal Weatherstrip, Parts use Part Class = Weatherstrip
                                 '=================================================================================
-                                oInstructionList.Add(New MultilevelBomInstruction("Profile", "B5068"))
                                 oInstructionList.Add(New MultilevelBomInstruction("Profile", "B5068"))
                                 oInstructionList.Add(New MultilevelBomInstruction("Cut Length", oSubUnit.Height - 1.71875))
                                 oInstructionList.Add(New MultilevelBomInstruction("Cut Angle 1", 90))
