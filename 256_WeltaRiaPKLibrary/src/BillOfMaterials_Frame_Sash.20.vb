@@ -117,12 +117,11 @@ Partial Public Class BillOfMaterials_Frame_Sash
         Dim bMiteCut45DegreeCutAngleAdjustment As Boolean
         bMiteCut45DegreeCutAngleAdjustment = False
         If bIsExteriorDoor = True And bIsVistaLuxeCollection = False And sSidelineOperation = "Fixed - Direct Set" And sSashOperation = "Outswing" Then
-            ' The loop reads Overall Rail Width from oSubunit, not from oParentSillRail. So
-            ' the flag is set when the parent slab has at least one Sill Rail and this
-            ' subunit's own width is 1.8125. 1.8125 is exactly representable as a Single, so
-            ' the plain = comparison can match.
+            ' The loop reads Overall Rail Width from each parent Sill Rail. So the flag is
+            ' set when the parent slab has a Sill Rail whose width is 1.8125. 1.8125 is
+            ' exactly representable as a Single, so the plain = comparison can match.
             For Each oParentSillRail In FindSubUnits(oParentSlab, "Sill Rail")
-                Dim nOverallRailWidth As Single = GetSubunitDimensionFloatValue(oSubunit, "Overall Rail Width")
+                Dim nOverallRailWidth As Single = GetSubunitDimensionFloatValue(oParentSillRail, "Overall Rail Width")
                 If nOverallRailWidth = 1.8125 Then
                     bMiteCut45DegreeCutAngleAdjustment = True
                     Exit For
