@@ -127,7 +127,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     Me.AddNewPartInstruction(oPart, "Actual Glass Height", fltGlassHeight)
 
 
-                    Exit Do
+                    If intSequence >= fltNumberOfPanelGlass Then Exit Do
                 Loop
 
             End If
