@@ -174,7 +174,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         Select Case sPanelWidth
             Case "4-0"
                 sPanelWidth = "2-0"
-            Case "4-4"
+            Case "4-4", "4-8"
                 sPanelWidth = "2-4"
             Case "5-0"
                 sPanelWidth = "2-6"
