@@ -1923,7 +1923,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 						' a cut length of 48 gives 9.25, 9.25 and 23.5. The third piece is
 						' added only when its length comes out positive.
 						If bCreateLockSubKIS Then
-							Dim tSBP As MultilevelBomPart = oAssembly.Parts(oAssembly.Parts.Count - 1)
+							Dim tSBP As MultilevelBomPart = tWSet.Parts(tWSet.Parts.Count - 1)
 							If tSBP IsNot Nothing Then
 								Dim sPL As Single = GetInstructionValues_Numeric(tSBP.Instructions("Cut Length"))
 								Dim nL1 As Single = 0
@@ -1969,12 +1969,12 @@ Partial Public Class BillOfMaterials_Frame_Sash
 								AddNewPartInstruction(tSBP, "Cut Length", nL1)
 								AddNewPartInstruction(tSBP, "Cut Length (Fractional Inches)", CommonConstants.Num2Frac(nL1) & """")
 								Dim tSBP2 As MultilevelBomPart = CopyBOMParts(New MultilevelBomPart, tSBP)
-								oAssembly.Parts.Add(tSBP2)
+								tWSet.Parts.Add(tSBP2)
 								AddNewPartInstruction(tSBP2, "Cut Length", nL2)
 								AddNewPartInstruction(tSBP2, "Cut Length (Fractional Inches)", CommonConstants.Num2Frac(nL2) & """")
 								If nL3 > 0 Then
 									Dim tSBP3 As MultilevelBomPart = CopyBOMParts(New MultilevelBomPart, tSBP)
-									oAssembly.Parts.Add(tSBP3)
+									tWSet.Parts.Add(tSBP3)
 									AddNewPartInstruction(tSBP3, "Cut Length", nL3)
 									AddNewPartInstruction(tSBP3, "Cut Length (Fractional Inches)", CommonConstants.Num2Frac(nL3) & """")
 								End If
