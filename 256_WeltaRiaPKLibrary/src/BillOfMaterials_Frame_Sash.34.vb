@@ -203,7 +203,6 @@ Partial Public Class BillOfMaterials_Frame_Sash
             Dim WoodRectHead As String = "Miter"
             Dim WoodRectSill As String = "Miter"
 
-            nPartNum = 0
             Dim strFramePartDesc As String = "Frame " & CType(CompSegment.Orientation, Orientation).ToString & " Stop"
             ' For hinging L, R or V, the sill position takes an operator cover instead of a
             ' sill stop. This changes both the profile lookup and the part description.
