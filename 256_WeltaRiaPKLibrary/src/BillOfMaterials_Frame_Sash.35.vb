@@ -1073,7 +1073,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 					Case "Crank Out", "EP Crank Out", "XL Crank Out", "Match Crank Out Profile", "Match EP Crank Out Profile", "Match XL Crank Out Profile"
 						' The radius head case with "S" hinging is checked before the general
 						' #106/Lock Box case, which would also match it.
-						If (sClassicSeries Or sVintage.Contains("#106")) And sSashHinging = "S" And bIsRadiusHead Then
+						If (bIsUltraSeries Or sClassicSeries) And (sVintage.Contains("#106") Or sVintage = "Lock Box") And sSashHinging = "S" And bIsRadiusHead Then
 							Select Case sSashSegmentOrientation
 								Case "Head", "Sill", "LeftSide", "RightSide"
 									sPartNumber = "BU106"
