@@ -101,7 +101,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                 'Get Hinging
                 strHinging1 = ""
-                If Not oAssembly.Instructions("Panel Hinging") Is Nothing Then strHinging1 = oAssembly.Instructions("Sash Hinging").Value
+                If Not oAssembly.Instructions("Sash Hinging") Is Nothing Then strHinging1 = oAssembly.Instructions("Sash Hinging").Value
 
                 'Get number of glass
                 sngGlassQty = oWindow.Glass.Count()
@@ -134,7 +134,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 sngCurrentPartThickness = 0
 
                 If Not oWindow.QuestionGroups("Unit") Is Nothing Then
-                    If Not oWindow.QuestionGroups("Unit").Questions("Sash Designation") Is Nothing Then
+                    If Not oWindow.QuestionGroups("Unit").Questions("Panel Designation") Is Nothing Then
                         Dim strPanelDesignation As String = oWindow.QuestionGroups("Unit").Questions("Panel Designation").CurrentStringValue
                         AddNewAssembyInstruction(oAssembly, "Sash Designation", strPanelDesignation)
                     End If
@@ -172,14 +172,15 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     ' Fir is used only when all four conditions hold. For example, profile "1000",
                     ' hinging "S", a performance value containing "High Performance" and a width
                     ' of 80 give Fir. A width and height of exactly 72 do not.
+                    Dim strPartExteriorSpec As String = strExteriorSpec
                     If strCurrentPartProfile = "1000" And strHinging = "S" And strPerformance.Contains("High Performance") And (oWindow.Width > 72 Or oWindow.Height > 72) Then
-                        strExteriorSpec = "Fir"
+                        strPartExteriorSpec = "Fir"
                     End If
 
                     'Pass Part Info
                     'Pass values that are the same for wood and non-wood parts
                     insList.Add(New MultilevelBomInstruction("Interior Species", strInteriorSpec))
-                    insList.Add(New MultilevelBomInstruction("Exterior Species", strExteriorSpec))
+                    insList.Add(New MultilevelBomInstruction("Exterior Species", strPartExteriorSpec))
                     insList.Add(New MultilevelBomInstruction("Exterior Color", strExteriorColor))
                     insList.Add(New MultilevelBomInstruction("Color", strComboColorFinish))
 
