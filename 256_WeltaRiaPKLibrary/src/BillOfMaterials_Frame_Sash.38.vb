@@ -1025,10 +1025,10 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                         sDescription = CSSharedFunctions.BOM_CreatePartDescription(sPartName, "", "", sCompOrient)
 
-                        ' This mixes the window's EndY with its StartX. Example without a sash
-                        ' kit: EndY 60 and StartX 0 give 60 - 0 - 0.0625 - 1.25 = 58.6875. With a
+                        ' This uses the window's EndY and StartY. Example without a sash
+                        ' kit: EndY 60 and StartY 0 give 60 - 0 - 0.0625 - 1.25 = 58.6875. With a
                         ' sash kit, both 1.21875 offsets are added, giving 61.125.
-                        fCutLength = oWindow.EndY + fX2JamblinerOffset - (oWindow.StartX - fX1JamblinerOffset) - 0.0625 - 1.25
+                        fCutLength = oWindow.EndY + fX2JamblinerOffset - (oWindow.StartY - fX1JamblinerOffset) - 0.0625 - 1.25
 
                         oInstructions.Add(New MultilevelBomInstruction("Cut Length", fCutLength))
 
