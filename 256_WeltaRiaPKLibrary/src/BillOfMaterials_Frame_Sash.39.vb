@@ -135,10 +135,10 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                 End If
 
-                ' Cottage, Reverse and Custom all set blnStandard, so in the If chains below
-                ' the blnStandard branch serves every named split, and the Else branch runs
-                ' only when Sash Split is missing or starts with none of those words.
-                If blnCottage Or blnReverse Or blnCustom Then
+                ' Only Cottage sets blnStandard, so in the If chains below Reverse takes its
+                ' own branch, and the Else branch runs for Custom or when Sash Split is
+                ' missing or starts with none of those words.
+                If blnCottage Then
                     blnStandard = True
                 End If
 
