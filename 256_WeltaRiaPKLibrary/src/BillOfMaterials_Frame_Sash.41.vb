@@ -741,6 +741,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 sPartNumber = "BU207"
 
                 sPartDescription = BOM_CreatePartDescription(sPartName, "", sColor, sOrient, False)
+                oLI.Add(New MultilevelBomInstruction("Quantity", iStopQty))
                 oLI.Add(New MultilevelBomInstruction("Color", sColor))
                 oLI.Add(New MultilevelBomInstruction("Finish Type", sExteriorFinishType))
                 oLI.Add(New MultilevelBomInstruction("Milenix Color Code", sColorCode))
