@@ -1124,7 +1124,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             ' Stile strips take their lengths in the extrusion places, 1.625
                             ' here and 2.0625 for the secondary strip, with zero tenon
                             ' lengths. Head and sill strips use the tenon places instead.
-                            CSSharedFunctions.CreatePartGeoBOM_GetCompSettings(0F, 0F, 0F, 0F, 1.625F, 0F, 1.625F, 0F, "", "", "", "", "SD", "", "", "", "", "", "", "SD", "", "", oSetting)
+                            CSSharedFunctions.CreatePartGeoBOM_GetCompSettings(0F, 0F, 0F, 0F, 1.625F, 0F, 1.625F, 0F, "", "", "", "SD", "", "", "", "", "", "", "SD", "", "", "", oSetting)
                             CSSharedFunctions.CreatePartGeoBOM_CreatePart(sPartDetails, sShape, "Vinyl", sGeoType, 0F, oSetting, oCommon.Windows(0), oAssembly, oCompSegs, oCompSeg, oInstructions)
 
                             sGeoType = "Wstp Secondary Stile MJ"
