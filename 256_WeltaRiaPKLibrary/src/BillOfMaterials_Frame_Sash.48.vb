@@ -638,6 +638,9 @@ Partial Public Class BillOfMaterials_Frame_Sash
             bomInstList.Add(New TormeVex.MultilevelBomInstruction("Parent Assembly", "Frame"))
             bomInstList.Add(New TormeVex.MultilevelBomInstruction("Color", sExteriorFrameColor))
             bomInstList.Add(New TormeVex.MultilevelBomInstruction("Finish Type", sAluminumFinishTypeExt))
+            bomInstList.Add(New TormeVex.MultilevelBomInstruction("Milenix Color Code", sExteriorFrameColorCode))
+            bomInstList.Add(New TormeVex.MultilevelBomInstruction("Color Abbreviation", sExteriorFrameColorAbbrev))
+            bomInstList.Add(New TormeVex.MultilevelBomInstruction("Color_QA", sExteriorFrameColor_QA))
             CreatePartsWithDimensions("Blindstop Cladding Right Side", "BU019", "RightSide", 0.875, -0.757813, 0.0#, -0.757813, 0.0#, "Miter", "LapSillThrough", "Blindstop Cladding ", oWindow, oAssembly, bomInstList)
 
         ElseIf (sSeriesName = "Ultra Series") Or (sSeriesName = "VistaLuxe Collection") Then
