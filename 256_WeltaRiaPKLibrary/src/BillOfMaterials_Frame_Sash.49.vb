@@ -458,11 +458,11 @@ Partial Public Class BillOfMaterials_Frame_Sash
                         strSubAssemblyPartDescription = strSubAssemblyPartDescription & " (Narrow)"
                         ' The upper bucket boundaries are 30.25, 36.25 and 48.25 for narrow
                         ' profiles. Longer narrow lengths fall to 5124160.
-                        If sglOffset + sglWSAdjust < 30.25 Or SinglesAreEqual(sglOffset, 30.25) Then
+                        If sglOffset + sglWSAdjust < 30.25 Or SinglesAreEqual(sglOffset + sglWSAdjust, 30.25) Then
                             strBLCOnlyWeatherstripNum = "5126210"
-                        ElseIf sglOffset + sglWSAdjust < 36.25 Or SinglesAreEqual(sglOffset, 36.25) Then
+                        ElseIf sglOffset + sglWSAdjust < 36.25 Or SinglesAreEqual(sglOffset + sglWSAdjust, 36.25) Then
                             strBLCOnlyWeatherstripNum = "5126360"
-                        ElseIf sglOffset + sglWSAdjust < 48.25 Or SinglesAreEqual(sglOffset, 48.25) Then
+                        ElseIf sglOffset + sglWSAdjust < 48.25 Or SinglesAreEqual(sglOffset + sglWSAdjust, 48.25) Then
                             strBLCOnlyWeatherstripNum = "5126180"
                         Else
                             strBLCOnlyWeatherstripNum = "5124160"
@@ -472,15 +472,15 @@ Partial Public Class BillOfMaterials_Frame_Sash
                         strSubAssemblyPartDescription = strSubAssemblyPartDescription & " (Wide)"
                         ' Wide profiles add buckets at 54.25 and 60.25 before falling to
                         ' 5124160.
-                        If sglOffset + sglWSAdjust < 30.25 Or SinglesAreEqual(sglOffset, 30.25) Then
+                        If sglOffset + sglWSAdjust < 30.25 Or SinglesAreEqual(sglOffset + sglWSAdjust, 30.25) Then
                             strBLCOnlyWeatherstripNum = "5162950"
-                        ElseIf sglOffset + sglWSAdjust < 36.25 Or SinglesAreEqual(sglOffset, 36.25) Then
+                        ElseIf sglOffset + sglWSAdjust < 36.25 Or SinglesAreEqual(sglOffset + sglWSAdjust, 36.25) Then
                             strBLCOnlyWeatherstripNum = "5161910"
-                        ElseIf sglOffset + sglWSAdjust < 48.25 Or SinglesAreEqual(sglOffset, 48.25) Then
+                        ElseIf sglOffset + sglWSAdjust < 48.25 Or SinglesAreEqual(sglOffset + sglWSAdjust, 48.25) Then
                             strBLCOnlyWeatherstripNum = "5161100"
-                        ElseIf sglOffset + sglWSAdjust < 54.25 Or SinglesAreEqual(sglOffset, 54.25) Then
+                        ElseIf sglOffset + sglWSAdjust < 54.25 Or SinglesAreEqual(sglOffset + sglWSAdjust, 54.25) Then
                             strBLCOnlyWeatherstripNum = "5161610"
-                        ElseIf sglOffset + sglWSAdjust < 60.25 Or SinglesAreEqual(sglOffset, 60.25) Then
+                        ElseIf sglOffset + sglWSAdjust < 60.25 Or SinglesAreEqual(sglOffset + sglWSAdjust, 60.25) Then
                             strBLCOnlyWeatherstripNum = "5161780"
                         Else
                             strBLCOnlyWeatherstripNum = "5124160"
