@@ -256,10 +256,10 @@ Partial Public Class BillOfMaterials_Frame_Sash
                                 ' no segment can match.
                                 If rswside.Orientation.ToString = ProductionPart.Instructions("Line Segment Name").Value Then
                                     ' A match needs the same orientation and a difference of at
-                                    ' most 0.3125 inch either way. Both tests use a strict
-                                    ' ordering, so a Cut Length exactly equal to the rounded
-                                    ' segment matches neither.
-                                    If Seg1 - Seg1Rounded <= 0.3125 And Seg1Rounded < Seg1 Then
+                                    ' most 0.3125 inch either way. The first test also
+                                    ' matches a Cut Length exactly equal to the rounded
+                                    ' segment.
+                                    If Seg1 - Seg1Rounded <= 0.3125 And Seg1Rounded <= Seg1 Then
                                         SegmentMatched = True
                                     ElseIf Seg1Rounded - Seg1 <= 0.3125 And Seg1 < Seg1Rounded Then
                                         SegmentMatched = True
