@@ -404,7 +404,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
 
                         oInstructionList.Add(New MultilevelBomInstruction("Part Class", "Aluminum Extrusion"))
-                        oInstructionList.Add(New MultilevelBomInstruction("Color", strExteriorColorLine))
+                        oInstructionList.Add(New MultilevelBomInstruction("Color", strExteriorColorForExtrusions))
                         oInstructionList.Add(New MultilevelBomInstruction("Part Type Description", strExtrusionDescriptionForOverallDimensions))
                         oInstructionList.Add(New MultilevelBomInstruction("Milenix Color Code", strColorCode))
                         oInstructionList.Add(New MultilevelBomInstruction("Color Abbreviation", strColorAbbr))
@@ -970,11 +970,11 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                     End If
 
-                    ' Fixed and Stat panels both get a stationary head bracket on the top rail.
+                    ' Stat panels get a stationary head bracket on the top rail here; Fixed panels get theirs below.
                     ' The part name forces Mill color regardless of the exterior color.
-                    If (strHinging = "Fixed" Or strHinging = "Stat") And strPanelProfile = "Top Rail" Then
+                    If strHinging = "Stat" And strPanelProfile = "Top Rail" Then
 
-                        'Aluminum head bracket for a Fixed sash or a Stat sash.
+                        'Aluminum head bracket for a Stat sash.
                         strExtrusionDescription = "Aluminum Stationary Sash Bracket"
                         strPartDescription = "Aluminum Stationary Sash Bracket"
 
@@ -1116,7 +1116,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                     If strHinging = "Fixed" And strPanelProfile = "Top Rail" Then
 
-                        'Aluminum head bracket for a Fixed sash or a Stat sash.
+                        'Aluminum head bracket for a Fixed sash.
                         strExtrusionDescription = "Aluminum Stationary Sash Bracket"
                         strPartDescription = "Aluminum Stationary Sash Bracket"
 
