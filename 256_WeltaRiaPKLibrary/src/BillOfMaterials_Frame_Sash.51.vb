@@ -421,14 +421,13 @@ Partial Public Class BillOfMaterials_Frame_Sash
         '*** changed specialized overlap property to props taking specified value instead of boolean
         Select Case strOrientaion
             Case "Head"
-                ' Thickness is stored only on the member named by strOrientaion. The other
-                ' thickness properties keep their defaults.
+                ' Thickness is stored only on the member named by strOrientaion, on both sides for
+                ' a side. The other thickness properties keep their defaults.
                 settings.HeadT = dblThickness
             Case "Sill"
                 settings.SillT = dblThickness
-            Case "Left Side"
+            Case "Left Side", "LeftSide", "Right Side", "RightSide"
                 settings.LeftSideT = dblThickness
-            Case "Right Side"
                 settings.RightSideT = dblThickness
         End Select
 
