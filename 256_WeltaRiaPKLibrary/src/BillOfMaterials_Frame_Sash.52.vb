@@ -209,16 +209,15 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 End Select
         End Select
 
-        ' Only the thickness field for the given orientation is written. The other thickness
-        ' fields keep their CompSettings values.
+        ' Only the thickness field for the given orientation is written, both side fields for a
+        ' side. The other thickness fields keep their CompSettings values.
         Select Case strOrientaion
             Case "Head"
                 oCutSettings.HeadT = sThickness
             Case "Sill"
                 oCutSettings.SillT = sThickness
-            Case "Left Side"
+            Case "LeftSide", "Left Side", "RightSide", "Right Side"
                 oCutSettings.LeftSideT = sThickness
-            Case "Right Side"
                 oCutSettings.RightSideT = sThickness
         End Select
 
