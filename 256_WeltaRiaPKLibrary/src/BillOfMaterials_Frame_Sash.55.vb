@@ -143,7 +143,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 '   GET POSITION OF THE SASH IN THE FRAME FROM TRANSOMSTUDIO SASH DIMENSIONS
                 If oWindow.QuestionGroups("Unit") IsNot Nothing Then
                     If oWindow.QuestionGroups("Unit").Questions("Sash Designation") IsNot Nothing Then
-                        Dim strSashDesignation As String = oWindow.QuestionGroups("Unit").Questions("Panel Designation").CurrentStringValue
+                        Dim strSashDesignation As String = oWindow.QuestionGroups("Unit").Questions("Sash Designation").CurrentStringValue
                         AddNewAssembyInstruction(oAssembly, "Sash Designation", strSashDesignation)
                     End If
                 End If
@@ -323,12 +323,13 @@ Partial Public Class BillOfMaterials_Frame_Sash
                         End If
 
                         '   FIR Check
+                        Dim strPartExteriorSpecies As String = strExteriorSpecies
                         If strPartProfile = "1000" And strPerformance.Contains("High Performance") And (oWindow.Width > 72 Or oWindow.Height > 72) Then
-                            strExteriorSpecies = "Fir"
+                            strPartExteriorSpecies = "Fir"
                         End If
 
                         oMultilevelBomInstructionListDimParts.Add(New MultilevelBomInstruction("Interior Species", strInteriorSpecies))
-                        oMultilevelBomInstructionListDimParts.Add(New MultilevelBomInstruction("Exterior Species", strExteriorSpecies))
+                        oMultilevelBomInstructionListDimParts.Add(New MultilevelBomInstruction("Exterior Species", strPartExteriorSpecies))
                         oMultilevelBomInstructionListDimParts.Add(New MultilevelBomInstruction("Exterior Color", strExteriorColor))
                         oMultilevelBomInstructionListDimParts.Add(New MultilevelBomInstruction("Color", sColor_Finish))
 
