@@ -856,69 +856,77 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 For Each oChildAWin In CommonConstants.FindSubUnits(oWindow, "Glass")
                     oADim = oChildAWin.Dimensions("Window Bottom Rail")
                     If Not oADim Is Nothing Then
-                        If oADim.Visible Then bottom = oADim.Value
+                        If oADim.Visible Then
+                            bottom = oADim.Value
+                            ' Snaps the measured size to the stock width whose band holds it; each band
+                            ' ends 1/8 above its stock width. For example, 2.9 gives 2.828125 and 4.6
+                            ' gives 4.53125. A value above the top band keeps the size taken from the
+                            ' dimension.
+                            Select Case oADim.Value
+                            Case Is <= 2.75
+                                bottom = 2.625
+                            Case Is <= 2.953125
+                                bottom = 2.828125
+                            Case Is <= 4.65625
+                                bottom = 4.53125
+                            Case Is <= 6.125
+                                bottom = 6.0
+                            End Select
+                        End If
                     End If
-                    ' Snaps the measured size to the stock width whose band holds it; each band
-                    ' ends 1/8 above its stock width. For example, 2.9 gives 2.828125 and 4.6
-                    ' gives 4.53125. A value above the top band keeps the size taken from the
-                    ' dimension.
-                    Select Case oADim.Value
-                    Case Is <= 2.75
-                        bottom = 2.625
-                    Case Is <= 2.953125
-                        bottom = 2.828125
-                    Case Is <= 4.65625
-                        bottom = 4.53125
-                    Case Is <= 6.125
-                        bottom = 6.0
-                    End Select
 
                     oADim = oChildAWin.Dimensions("Window Top Rail")
                     If Not oADim Is Nothing Then
-                        If oADim.Visible Then top = oADim.Value
+                        If oADim.Visible Then
+                            top = oADim.Value
+                            Select Case oADim.Value
+                            Case Is <= 2.75
+                                top = 2.625
+                            Case Is <= 2.953125
+                                top = 2.828125
+                            Case Is <= 4.65625
+                                top = 4.53125
+                            Case Is <= 6.125
+                                top = 6.0
+                            End Select
+                        End If
                     End If
-                    Select Case oADim.Value
-                    Case Is <= 2.75
-                        top = 2.625
-                    Case Is <= 2.953125
-                        top = 2.828125
-                    Case Is <= 4.65625
-                        top = 4.53125
-                    Case Is <= 6.125
-                        top = 6.0
-                    End Select
 
                     oADim = oChildAWin.Dimensions("Window Left Stile")
                     If Not oADim Is Nothing Then
-                        If oADim.Visible Then left = oADim.Value
+                        If oADim.Visible Then
+                            left = oADim.Value
+                            ' In this case the stile bands end at 6.1875 and snap to 6.0625, unlike the
+                            ' rail bands, which stop at 6.125 and 6.0.
+                            Select Case oADim.Value
+                            Case Is <= 2.75
+                                left = 2.625
+                            Case Is <= 2.953125
+                                left = 2.828125
+                            Case Is <= 4.65625
+                                left = 4.53125
+                            Case Is <= 6.1875
+                                left = 6.0625
+                            End Select
+                        End If
                     End If
-                    ' In this case the stile bands end at 6.1875 and snap to 6.0625, unlike the
-                    ' rail bands, which stop at 6.125 and 6.0.
-                    Select Case oADim.Value
-                    Case Is <= 2.75
-                        left = 2.625
-                    Case Is <= 2.953125
-                        left = 2.828125
-                    Case Is <= 4.65625
-                        left = 4.53125
-                    Case Is <= 6.1875
-                        left = 6.0625
-                    End Select
 
                     oADim = oChildAWin.Dimensions("Window Right Stile")
                     If Not oADim Is Nothing Then
-                        If oADim.Visible Then right = oADim.Value
+                        If oADim.Visible Then
+                            right = oADim.Value
+                            Select Case oADim.Value
+                            Case Is <= 2.75
+                                right = 2.625
+                            Case Is <= 2.953125
+                                right = 2.828125
+                            Case Is <= 4.65625
+                                right = 4.53125
+                            Case Is <= 6.1875
+                                right = 6.0625
+                            End Select
+                        End If
                     End If
-                    Select Case oADim.Value
-                    Case Is <= 2.75
-                        right = 2.625
-                    Case Is <= 2.953125
-                        right = 2.828125
-                    Case Is <= 4.65625
-                        right = 4.53125
-                    Case Is <= 6.1875
-                        right = 6.0625
-                    End Select
 
                     ' Inner widths are 1/2 less than the snapped widths, e.g. 2.625 gives 2.125.
                     bottomIn = bottom - 0.5
@@ -1072,65 +1080,73 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     For Each oChildAWin In CommonConstants.FindSubUnits(oWindow, "Glass")
                         oADim = oChildAWin.Dimensions("Window Bottom Rail")
                         If Not oADim Is Nothing Then
-                            If oADim.Visible Then bottom = oADim.Value
+                            If oADim.Visible Then
+                                bottom = oADim.Value
+                                Select Case oADim.Value
+                                Case Is <= 2.75
+                                    bottom = 2.625
+                                Case Is <= 2.953125
+                                    bottom = 2.828125
+                                Case Is <= 4.65625
+                                    bottom = 4.53125
+                                Case Is <= 6.125
+                                    bottom = 6.0
+                                End Select
+                            End If
                         End If
-                        Select Case oADim.Value
-                        Case Is <= 2.75
-                            bottom = 2.625
-                        Case Is <= 2.953125
-                            bottom = 2.828125
-                        Case Is <= 4.65625
-                            bottom = 4.53125
-                        Case Is <= 6.125
-                            bottom = 6.0
-                        End Select
 
                         oADim = oChildAWin.Dimensions("Window Top Rail")
                         If Not oADim Is Nothing Then
-                            If oADim.Visible Then top = oADim.Value
+                            If oADim.Visible Then
+                                top = oADim.Value
+                                Select Case oADim.Value
+                                Case Is <= 2.75
+                                    top = 2.625
+                                Case Is <= 2.953125
+                                    top = 2.828125
+                                Case Is <= 4.65625
+                                    top = 4.53125
+                                Case Is <= 6.125
+                                    top = 6.0
+                                End Select
+                            End If
                         End If
-                        Select Case oADim.Value
-                        Case Is <= 2.75
-                            top = 2.625
-                        Case Is <= 2.953125
-                            top = 2.828125
-                        Case Is <= 4.65625
-                            top = 4.53125
-                        Case Is <= 6.125
-                            top = 6.0
-                        End Select
 
                         oADim = oChildAWin.Dimensions("Window Left Stile")
                         If Not oADim Is Nothing Then
-                            If oADim.Visible Then left = oADim.Value
+                            If oADim.Visible Then
+                                left = oADim.Value
+                                ' Here the stile bands stop at 6.125 and snap to 6.0, the same as the
+                                ' rails.
+                                Select Case oADim.Value
+                                Case Is <= 2.75
+                                    left = 2.625
+                                Case Is <= 2.953125
+                                    left = 2.828125
+                                Case Is <= 4.65625
+                                    left = 4.53125
+                                Case Is <= 6.125
+                                    left = 6.0
+                                End Select
+                            End If
                         End If
-                        ' Here the stile bands stop at 6.125 and snap to 6.0, the same as the
-                        ' rails.
-                        Select Case oADim.Value
-                        Case Is <= 2.75
-                            left = 2.625
-                        Case Is <= 2.953125
-                            left = 2.828125
-                        Case Is <= 4.65625
-                            left = 4.53125
-                        Case Is <= 6.125
-                            left = 6.0
-                        End Select
 
                         oADim = oChildAWin.Dimensions("Window Right Stile")
                         If Not oADim Is Nothing Then
-                            If oADim.Visible Then right = oADim.Value
+                            If oADim.Visible Then
+                                right = oADim.Value
+                                Select Case oADim.Value
+                                Case Is <= 2.75
+                                    right = 2.625
+                                Case Is <= 2.953125
+                                    right = 2.828125
+                                Case Is <= 4.65625
+                                    right = 4.53125
+                                Case Is <= 6.125
+                                    right = 6.0
+                                End Select
+                            End If
                         End If
-                        Select Case oADim.Value
-                        Case Is <= 2.75
-                            right = 2.625
-                        Case Is <= 2.953125
-                            right = 2.828125
-                        Case Is <= 4.65625
-                            right = 4.53125
-                        Case Is <= 6.125
-                            right = 6.0
-                        End Select
 
                         bottomIn = bottom - 0.5
                         leftIn = left - 0.5
