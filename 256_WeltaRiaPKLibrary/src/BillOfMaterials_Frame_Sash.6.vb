@@ -556,6 +556,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                         ' For direct-set units the glazing bead and spline are built from the
                         ' frame BOM, because there is no sash to carry them.
                         If CC_IsVinylDirectSet(oWindow) Then
+                            Dim CC_GlazingBeadAttached As Boolean = False
                             For Each CC_SubUnit_Glass As AWindow In oWindow.SubUnits.GetByType(SubUnitTypes.Glass)
                                 If IsCorrectGlassforSash(oWindow, BOM.Name, CC_SubUnit_Glass.SubUnitName) = True Then
 
@@ -632,10 +633,10 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                                     Next
 
-                                    If Related_item.Parts.Count > 0 Then
+                                    If Related_item.Parts.Count > 0 AndAlso Not CC_GlazingBeadAttached Then
 
                                         ' This special-order item is added to the unit BOM, not to
-                                        ' the frame BOM, whenever the bead assembly has parts.
+                                        ' the frame BOM, once when the bead assembly has parts.
                                         Dim cc_radius_glazingbead_spacer As New MultilevelBomPart("WindowComponent-Fentech", 1)
                                         cc_radius_glazingbead_spacer.Description = "Radius Bead purchased from Fentech"
 
@@ -644,8 +645,9 @@ Partial Public Class BillOfMaterials_Frame_Sash
                                         cc_radius_glazingbead_spacer.SpecialOrder = True
                                     End If
 
-                                    If Related_item.Parts.Count > 0 Then
+                                    If Related_item.Parts.Count > 0 AndAlso Not CC_GlazingBeadAttached Then
                                         BOM.Add(Related_item)
+                                        CC_GlazingBeadAttached = True
                                         AddNewAssembyInstruction(Related_item, "Unit Location ID", oWindow.VisualIndicator)
 
                                         ' The "Is Subunit Included" flag is copied down so the
