@@ -51,7 +51,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         ' Only the value "Triangular" changes later stop part numbers, thicknesses and mitered
         ' widths; an empty value uses the standard parts.
         Dim strInteriorBarProfile As String = String.Empty
-        If Not oWindow.Grilleapp.Questions("Bar Profile - Interior") Is Nothing AndAlso Not oWindow.Grilleapp.Questions("Second Bar Size").CurrentAnswer Is Nothing Then
+        If Not oWindow.Grilleapp.Questions("Bar Profile - Interior") Is Nothing AndAlso Not oWindow.Grilleapp.Questions("Bar Profile - Interior").CurrentAnswer Is Nothing Then
             strInteriorBarProfile = oWindow.Grilleapp.Questions("Bar Profile - Interior").CurrentAnswer.DisplayName
         End If
 
