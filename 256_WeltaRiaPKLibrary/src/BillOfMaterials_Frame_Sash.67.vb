@@ -113,9 +113,9 @@ Partial Public Class BillOfMaterials_Frame_Sash
         End If
         'bar profile first
         Dim sBarStyle As String = ""
-        ' sBarStyle stays empty unless both grille questions are present. Later code only
+        ' sBarStyle stays empty unless the interior bar profile is answered. Later code only
         ' tests it for "Triangular".
-        If (Not oWindow.Grilleapp.Questions.Item("Bar Profile - Interior") Is Nothing) AndAlso (Not oWindow.Grilleapp.Questions.Item("Second Bar Size").CurrentAnswer Is Nothing) Then
+        If (Not oWindow.Grilleapp.Questions.Item("Bar Profile - Interior") Is Nothing) AndAlso (Not oWindow.Grilleapp.Questions.Item("Bar Profile - Interior").CurrentAnswer Is Nothing) Then
             sBarStyle = CStr(oWindow.Grilleapp.Questions.Item("Bar Profile - Interior").CurrentAnswer.DisplayName)
         End If
         Dim sVintage As String
