@@ -421,7 +421,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
               ElseIf sOperation = "Outswing" Then
                 dCutLength_Sill = oSeg.CompLength - 2.75
               End If
-            Else
+            ElseIf oWindows.Count > 0 Then
               If sSillType = "ADA-compliant w/ Thermal Break" Or sSillType = "ADA-compliant w/o Thermal Break" _
               Or sSillType = "No Sill" Then
                 ' The side fillers and covers are sized from the first panel's height, whatever
@@ -613,7 +613,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 dInteriorStopSillAdded = -79 / 64 - dInteriorStopSillPlacement
               End If
               If bIsVistaLuxe2_0 Then
-                dCutLength = dCutLength - 3 / 16
+                dInteriorStopSillAdded = dInteriorStopSillAdded - 3 / 16
               End If
             ElseIf sSillType = "ADA-compliant w/ Thermal Break" Then
               dInteriorStopSillAdded = -79 / 64 - dInteriorStopSillPlacement
