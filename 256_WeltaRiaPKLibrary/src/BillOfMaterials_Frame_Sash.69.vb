@@ -244,6 +244,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         ' Scans every non-blank vertical mull of positive height in the sub-mull group. It
         ' records whether any window above or below it has no non-blank mull on its left or
         ' right. These flags are group-wide, not limited to the current segment's run.
+        If oSMG IsNot Nothing Then
         For Each oMull As WeltaRia.Mull In oSMG.Mulls
             'If mull is not blank, then see if any window is next to it
             If oMull.MullType <> MullTypes.None Then
@@ -276,6 +277,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 End If
             End If
         Next
+        End If
 
         'IsVistaLuxeInswingSillandFloorSillMaterialisAluminum
         If bIsWindowWithFloorSill And sSill.StartsWith("Aluminum") And sOperation = "Inswing" Then
@@ -1395,7 +1397,8 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 ' is then taken from the start and end points.
                 If dWallThickness > 4.5625 Then
                     If bIsComplementaryProducts = True Then
-                        dSillCutLength = dSillCutLength - (dBrickMouldFactor * 2)
+                        dStartOfBAFWindowList = dStartOfBAFWindowList + dBrickMouldFactor
+                        dEndOfBAFWindowList = dEndOfBAFWindowList - dBrickMouldFactor
                     Else
                         If bNosingFromLeftVertMull = False Then
                             dStartOfBAFWindowList = dStartOfBAFWindowList + 0.875
@@ -1406,7 +1409,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     End If
                 End If
                 ' The cut is taken from the adjusted start and end points, so it includes any
-                ' 7/8" pull-in made above.
+                ' pull-in made above.
                 dSillCutLength = dEndOfBAFWindowList - dStartOfBAFWindowList
 
                 oInstructionsTable.Add(New MultilevelBomInstruction("Cut Length", CStr(dSillCutLength)))
