@@ -31,6 +31,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                 'Left side
                 oLeftMull = Nothing
+                bLeftValid = False
                 If oLWindow.LeftMulls.Count > 0 Then
                     For Each oMull In oLWindow.LeftMulls
                         ' A MullType of zero is skipped; any other value counts as a mull here.
@@ -82,6 +83,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                 'Right side
                 oRightMull = Nothing
+                bRightValid = False
                 If oRWindow.RightMulls.Count > 0 Then
                     ' Unlike the left walk, only the first entry of RightMulls is examined,
                     ' because the Exit For after the If ends the loop whichever branch ran.
