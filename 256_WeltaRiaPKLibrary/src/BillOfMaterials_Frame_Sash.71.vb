@@ -753,7 +753,7 @@ Partial Public Class BillOfMaterials_Frame_Sash : Inherits VSAPKLibrary
                     End If
                     sPartDescription = BOM_CreatePartDescription("Cladding", "", sExteriorColor, sSeg, False)
                     al_GeoBomInstructions.Add(New MultilevelBomInstruction("Cut Length", nExtLength))
-                    al_GeoBomInstructions.Add(New MultilevelBomInstruction("Color", sScreenChannelColor))
+                    al_GeoBomInstructions.Add(New MultilevelBomInstruction("Color", sExteriorColor))
                     al_GeoBomInstructions.Add(New MultilevelBomInstruction("Finish Type", sFinishType))
                     CreatePartByLookup(oAssembly, "Aluminum Extrusion", sPartNumber, sPartNumber, sPartDescription, 1, sExteriorColor, "Frame Extrusion", sProductSequenceCodeFrame, al_GeoBomInstructions, Nothing)
                 End If
@@ -1258,19 +1258,19 @@ Partial Public Class BillOfMaterials_Frame_Sash : Inherits VSAPKLibrary
                         Case Else
                             nExtensionWidthCalc = nExtensionWidthCalcDimInteriorProfile
                             If nExtensionWidthCalcDim_SlidingScreenNumberQuestion > 0 Then
-                                If (nExtensionWidthCalc - nExtensionWidthCalcDim_SlidingScreenNumberQuestion >= 0.4375) And (nExtensionWidthCalc + nExtensionWidthCalcDim_SlidingScreenNumberQuestion <= 0.4375) Then
+                                If (nExtensionWidthCalc - nExtensionWidthCalcDim_SlidingScreenNumberQuestion <= 0.4375) And (nExtensionWidthCalc + nExtensionWidthCalcDim_SlidingScreenNumberQuestion >= 0.4375) Then
                                     nExtensionWidthCalc = 0.4375
-                                ElseIf (nExtensionWidthCalc - nExtensionWidthCalcDim_SlidingScreenNumberQuestion >= 0.6875) And (nExtensionWidthCalc + nExtensionWidthCalcDim_SlidingScreenNumberQuestion <= 0.6875) Then
+                                ElseIf (nExtensionWidthCalc - nExtensionWidthCalcDim_SlidingScreenNumberQuestion <= 0.6875) And (nExtensionWidthCalc + nExtensionWidthCalcDim_SlidingScreenNumberQuestion >= 0.6875) Then
                                     nExtensionWidthCalc = 0.6875
-                                ElseIf (nExtensionWidthCalc - nExtensionWidthCalcDim_SlidingScreenNumberQuestion >= 1) And (nExtensionWidthCalc + nExtensionWidthCalcDim_SlidingScreenNumberQuestion <= 1) Then
+                                ElseIf (nExtensionWidthCalc - nExtensionWidthCalcDim_SlidingScreenNumberQuestion <= 1) And (nExtensionWidthCalc + nExtensionWidthCalcDim_SlidingScreenNumberQuestion >= 1) Then
                                     nExtensionWidthCalc = 1
-                                ElseIf (nExtensionWidthCalc - nExtensionWidthCalcDim_SlidingScreenNumberQuestion >= 1.6875) And (nExtensionWidthCalc + nExtensionWidthCalcDim_SlidingScreenNumberQuestion <= 1.6875) Then
+                                ElseIf (nExtensionWidthCalc - nExtensionWidthCalcDim_SlidingScreenNumberQuestion <= 1.6875) And (nExtensionWidthCalc + nExtensionWidthCalcDim_SlidingScreenNumberQuestion >= 1.6875) Then
                                     nExtensionWidthCalc = 1.6875
-                                ElseIf (nExtensionWidthCalc - nExtensionWidthCalcDim_SlidingScreenNumberQuestion >= 2) And (nExtensionWidthCalc + nExtensionWidthCalcDim_SlidingScreenNumberQuestion <= 2) Then
+                                ElseIf (nExtensionWidthCalc - nExtensionWidthCalcDim_SlidingScreenNumberQuestion <= 2) And (nExtensionWidthCalc + nExtensionWidthCalcDim_SlidingScreenNumberQuestion >= 2) Then
                                     nExtensionWidthCalc = 2
-                                ElseIf (nExtensionWidthCalc - nExtensionWidthCalcDim_SlidingScreenNumberQuestion >= 2.125) And (nExtensionWidthCalc + nExtensionWidthCalcDim_SlidingScreenNumberQuestion <= 2.125) Then
+                                ElseIf (nExtensionWidthCalc - nExtensionWidthCalcDim_SlidingScreenNumberQuestion <= 2.125) And (nExtensionWidthCalc + nExtensionWidthCalcDim_SlidingScreenNumberQuestion >= 2.125) Then
                                     nExtensionWidthCalc = 2.125
-                                ElseIf (nExtensionWidthCalc - nExtensionWidthCalcDim_SlidingScreenNumberQuestion >= 2.4375) And (nExtensionWidthCalc + nExtensionWidthCalcDim_SlidingScreenNumberQuestion <= 2.4375) Then
+                                ElseIf (nExtensionWidthCalc - nExtensionWidthCalcDim_SlidingScreenNumberQuestion <= 2.4375) And (nExtensionWidthCalc + nExtensionWidthCalcDim_SlidingScreenNumberQuestion >= 2.4375) Then
                                     nExtensionWidthCalc = 2.4375
                                 End If
                             End If
