@@ -1788,7 +1788,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         seg_Desc = CSSharedFunctions.BOM_CreatePartDescription(seg_Choice, , seg_ColorFinishType, seg_Orientation)
         instructionList.Add(New MultilevelBomInstruction("Parent Assembly", "Sill"))
         instructionList.Add(New MultilevelBomInstruction("Cut Length", seg_Length))
-        CreatePartByLookup(oAssembly, "Weatherstrip", seg_PartNo, seg_PartNo, seg_Desc, 1, seg_ColorFinishType, seg_Choice, productSequenceCode, instructionList)
+        CreatePartByLookup(oAssembly, "Weatherstrip", seg_PartNo, seg_PartNo, seg_Desc, seg_Qty, seg_ColorFinishType, seg_Choice, productSequenceCode, instructionList)
       End If
 
       '***Door Panels Thresholds***
