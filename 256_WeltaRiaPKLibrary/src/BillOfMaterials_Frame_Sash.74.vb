@@ -230,10 +230,11 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
             'Jamb Size
             sExtFrameEleType = "Jamb"
+            sPartNumber = ""
             sDesc = CSSharedFunctions.BOM_CreatePartDescription(sExtFrameEleType, "", "", sCurrentSegOrient, False)
             ' These tests depend on the exact text from BOM_CreatePartDescription. No neighbour
             ' gives 7200, whatever the mull type. A neighbour with a type not listed leaves
-            ' sPartNumber unchanged, so it keeps the number last assigned.
+            ' sPartNumber empty.
             If sDesc = "Jamb Left Side" Then
                If leftEle = "" Then
                   sPartNumber = "7200"  'Five 10ths Standard Jamb with no mulls
