@@ -80,7 +80,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         ' so dOperc is 2.
         If sOperation.EndsWith("S") Then
             Dim L As Integer = Len(sOperation)
-            If Mid(sOperation, L - 1, 1) = "R" Then
+            If L > 1 AndAlso Mid(sOperation, L - 1, 1) = "R" Then
                 rht += 1
             End If
         End If
@@ -262,7 +262,8 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                 ElseIf sPartOrientation = "Jamb Right Side" Then
 
-                    If sPocketDetailLeft = "Standard" Then
+                    ' As on the left side, Standard and Pocket take the same part numbers.
+                    If sPocketDetailRight = "Standard" Or sPocketDetailRight = "Pocket" Then
                         If dOperc = 1 Then
                             sPartNo = "7259"
                         ElseIf dOperc = 2 Then
