@@ -183,9 +183,9 @@ Partial Public Class BillOfMaterials_Frame_Sash
             PartName = "Jamb"
             Description = CSSharedFunctions.BOM_CreatePartDescription(PartName, "", "", CurrentOrientation, False)
             ' Part numbers are only assigned when the description exactly matches one of the four
-            ' jamb names. PartNum is declared outside the loop, so any other description keeps the
-            ' number from the previous pass. The same side logic is repeated for left, head and
-            ' right.
+            ' jamb names. PartNum is cleared first, so any other description leaves it empty. The
+            ' same side logic is repeated for left, head and right.
+            PartNum = ""
             If Description = "Jamb Sill" Then
                 If BottomSpacing = "" Then
                     If StileType = "Traditional" Then
