@@ -405,7 +405,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 ' Extensions are exterior parts, so the interior species is "-".
                 oBomList.Add(New CommonLibrary.MultilevelBomInstruction("Interior Species", "-"))
                 oBomList.Add(New CommonLibrary.MultilevelBomInstruction("Exterior Species", ExteriorSpecies))
-                oBomList.Add(New CommonLibrary.MultilevelBomInstruction("Color", interiorFinish))
+                oBomList.Add(New CommonLibrary.MultilevelBomInstruction("Color", exteriorFinish))
                 oBomList.Add(New CommonLibrary.MultilevelBomInstruction("Part Width", PartWidthJEx))
                 'Determine the comp settings required for the part. In this case, generic geometry.
                 CreatePartGeoBOM_GetCompSettings(0, 0, 0, 0, -0.84, 0, -1, 0, "", "", "", "HD", "", "", "", "", "", "", "SL", "", "", "", NewCompSettings)
@@ -424,7 +424,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     Dim PartWidthJEx As Single = 1.15625
                     oBomList.Add(New CommonLibrary.MultilevelBomInstruction("Interior Species", "-"))
                     oBomList.Add(New CommonLibrary.MultilevelBomInstruction("Exterior Species", ExteriorSpecies))
-                    oBomList.Add(New CommonLibrary.MultilevelBomInstruction("Color", interiorFinish))
+                    oBomList.Add(New CommonLibrary.MultilevelBomInstruction("Color", exteriorFinish))
                     oBomList.Add(New CommonLibrary.MultilevelBomInstruction("Part Width", PartWidthJEx))
                     'Determine the comp settings required for the part. In this case, generic geometry.
                     CreatePartGeoBOM_GetCompSettings(0, 0, 0, 0, -0.84375, 0, 0, 0, "", "", "", "", "", "", "", "", "", "", "SL", "", "", "", NewCompSettings)
