@@ -128,9 +128,9 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
         For Each oGlassSeg As CompSegment In oGlassSegs
 
-            ' sZPart is not cleared before this Select Case. An unmatched hinging or a sticking
-            ' type other than Traditional or Cosmopolitan keeps the part number from the previous
-            ' part.
+            ' Cleared so an unmatched hinging or sticking type gives an empty part number rather
+            ' than the previous part's.
+            sZPart = ""
             sPosition = oGlassSeg.Orientation.ToString()
 
 
