@@ -376,9 +376,9 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
 		Dim oWindowsInSameIntegralMull As New WindowList
 
-		' A true result also adds oWindow to oWindowList, because VerifyWindowMullType adds every
-		' match to the list passed in.
-		If VerifyWindowMullType(oWindow, oWindowList, "Integral Mull") Then
+		' The check is given a separate list, because VerifyWindowMullType adds every match to the
+		' list passed in.
+		If VerifyWindowMullType(oWindow, New WindowList, "Integral Mull") Then
 			For Each oSiblingWindow As AWindow In Common.Windows
 				' Each sibling with an integral mull is added to oWindowsInSameIntegralMull as a
 				' side effect, which builds the set of candidate windows.
@@ -419,7 +419,6 @@ Partial Public Class BillOfMaterials_Frame_Sash
 			If oMulledWindow Is oCurrentWindow Then Continue For
 			If Not CheckIfWindowAlreadyExistsInWindowlist(oMulledWindow, oWindowsInSameIntegralMull) Then
 				If CheckIfWindowsJionedByMullType(oMulledWindow, oCurrentWindow, oWindowsInSameIntegralMull, strMullOption) Then
-					oWindowList_AllWindowsMulled.Add(oMulledWindow)
 					oWindowsInSameIntegralMull = FindMulledWindowsInSameFrame(oMulledWindow, oWindowsInSameIntegralMull, oWindowList_AllWindowsMulled, strMullOption)
 				End If
 			End If
