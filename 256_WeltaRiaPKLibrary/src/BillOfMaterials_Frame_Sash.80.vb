@@ -255,9 +255,8 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             End If
 
                             ' This runs after the "Custom " prefix above. For sGlazingBead =
-                            ' "Custom" the description becomes "Custom Custom " plus the original
-                            ' text.
-                            If Not sGlazingBead = "" Then
+                            ' "Custom" it is skipped, as that prefix is already applied.
+                            If Not sGlazingBead = "" AndAlso Not sGlazingBead = "Custom" Then
                                 oNewPart.Description = sGlazingBead + " " + oNewPart.Description
                             End If
                             AddComponentPartsInstructions_GlazingBead(oNewPart, oPanelAssembly)
