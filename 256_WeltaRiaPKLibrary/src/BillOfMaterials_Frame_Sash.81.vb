@@ -66,8 +66,9 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                 Dim strPartDescription As String = BOM_CreatePartDescription("Glazing Bead", strPartSpecies, "", strPartOrientation)
 
-                ' This list is created once for all sashes and segments, and this method never
-                ' clears it. Each call below is handed every entry added so far.
+                ' This list is started afresh for each segment. Each call below is handed only
+                ' the entries added for this segment.
+                oCutLengthInstruction = New MultilevelBomInstructionList
                 oCutLengthInstruction.add(New MultilevelBomInstruction("Interior Species", strPartSpecies))
                 oCutLengthInstruction.add(New MultilevelBomInstruction("Exterior Species", "-"))
                 oCutLengthInstruction.add(New MultilevelBomInstruction("Glazing Bead", strPanelGlazingBeadAppliedFinish))
