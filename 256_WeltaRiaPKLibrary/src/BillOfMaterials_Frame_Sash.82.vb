@@ -59,11 +59,11 @@ Partial Public Class BillOfMaterials_Frame_Sash
             bResult = True
         ElseIf strSashName = "Panel 1" And strGlassName = "Left Glass" Then
             bResult = True
-        ElseIf (bTwo And strSashName = "Panel 2") And strGlassName = "Right Glass" Then
+        ElseIf ((bTwo And strSashName = "Panel 2") Or (bThree And strSashName = "Panel 3")) And strGlassName = "Right Glass" Then
             bResult = True
         ElseIf (bFour And strSashName = "Panel 4") And strGlassName = "Right Glass" Then
             bResult = True
-        ElseIf strSashName = "Panel 3" And strGlassName = "Center Glass" Then
+        ElseIf strSashName = "Panel 2" And strGlassName = "Center Glass" Then
             bResult = True
         ElseIf strSashName = "Panel 2" And strGlassName = "Left Center Glass" Then
             bResult = True
