@@ -613,6 +613,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     sSQL = "SELECT AttrValue, Attr3 FROM Attributes WHERE GroupID = 218 AND Attr1 = '" + Replace(sSize, "'", "''") + "' AND Attr2 = '" + Replace(sPartInfo, "'", "''") + "'"
                     ' dt is refilled with the dual point rows.
                     Call FillAttributeDataset(sSQL, dt)
+                    iPartLength = 999
                     For Each drow In dt.Rows
                         If Not drow Is Nothing Then
                             sPartNo = drow("Attr3")
