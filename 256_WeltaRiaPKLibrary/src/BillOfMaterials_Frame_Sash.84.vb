@@ -843,9 +843,9 @@ Partial Public Class BillOfMaterials_Frame_Sash
                  If Not iPart.Instructions.Item("Part Length") Is Nothing And Not iPart.Instructions.Item("Cut Length") Is Nothing And Not iPart.Instructions.Item("Quantity") Is Nothing Then
                     iPart.Value = CalculatePartValue(iPart)
                  End If
-                 iPart.Description = "Sash Stop Left " & strProfColor
+                 iPart.Description = "Sash Stop Left " & strExtColor
                  Dim ipart2 As New CommonLibrary.MultilevelBomPart
-                 ipart2.Description = "Sash Stop Right " & strProfColor
+                 ipart2.Description = "Sash Stop Right " & strExtColor
                  ipart2.Value = iPart.Value
                  ipart2.ID = iPart.ID
                  For Each oInstruction As CommonLibrary.MultilevelBomInstruction In iPart.Instructions
