@@ -213,7 +213,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                                             End If
 
                                             oInstructions.Add(New MultilevelBomInstruction("Location", strPartLocation))
-                                            oInstructions.Add(New MultilevelBomInstruction("Color", strInteriorColor))
+                                            oInstructions.Add(New MultilevelBomInstruction("Color", If(strPartLocation = "Interior", strInteriorColor, strExteriorColor)))
                                             oInstructions.Add(New MultilevelBomInstruction("Assembly Label", strPanelAssemblyLabel))
                                             oInstructions.Add(New MultilevelBomInstruction("Part Orientation", strSubUnitOrientation))
                                             oInstructions.Add(New MultilevelBomInstruction("Cut Angle 1", "45"))
@@ -253,7 +253,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                                     End If
 
                                     oInstructions.Add(New MultilevelBomInstruction("Location", strPartLocation))
-                                    oInstructions.Add(New MultilevelBomInstruction("Color", strInteriorColor))
+                                    oInstructions.Add(New MultilevelBomInstruction("Color", If(strPartLocation = "Interior", strInteriorColor, strExteriorColor)))
                                     oInstructions.Add(New MultilevelBomInstruction("Assembly Label", strPanelAssemblyLabel))
                                     oInstructions.Add(New MultilevelBomInstruction("Part Orientation", strSubUnitOrientation))
                                     oInstructions.Add(New MultilevelBomInstruction("Cut Angle 1", "45"))
