@@ -56,7 +56,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 ' Painted or primed jambs need no stain part here. A painted jamb without
                 ' exterior coating passes the outer gate but adds no part, which the parts
                 ' check at the end handles.
-                If (MullionColor <> "" And MullionColor <> "Unfinished" And MullionColor <> "Primed" And Not MullionColor.Contains("Painted")) Or (MullionColor3 <> "" And MullionColor3 <> "Unfinished" And Not MullionColor3.Contains("Painted")) Then
+                If (MullionColor <> "" And MullionColor <> "Unfinished" And MullionColor <> "Primed" And Not MullionColor.Contains("Painted")) Or (MullionColor3 <> "" And MullionColor3 <> "Unfinished" And MullionColor3 <> "Primed" And Not MullionColor3.Contains("Painted")) Then
                     'Ext Jamb Color
                     Dim StainDN As String = ""
                     Dim StainFinish As String = ""
@@ -72,7 +72,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                         StainDN = "Extension Jamb Finish"
                         StainFinish = MullionColor
                     ElseIf MullionColor3 <> "" Then
-                        StainDN = "Extension Jamb Finish"
+                        StainDN = "Extension Jamb & Head and/or Seat Board Finish"
                         StainFinish = MullionColor3
                     End If
                     ' A single stain part with quantity 1 is added no matter how many jamb
@@ -174,18 +174,18 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             SpecialOrderFinishMultiLevelBOM.Instructions.Add(custInstruction)
                         End If
 
-                        ' Colours are appended with no separator, for example "Red" then
-                        ' "Blue" gives "RedBlue". Later Contains checks run against this
+                        ' Each colour is appended between "|" marks, for example "Red" then
+                        ' "Blue" gives "|Red||Blue|". Later Contains checks run against this
                         ' joined text.
-                        tempFrameColour &= CustomFrameColor
+                        tempFrameColour &= "|" & CustomFrameColor & "|"
 
                     End If
 
-                    ' Contains is a substring test on the joined string of colours already
-                    ' given a part, so a colour is skipped when it matches or sits inside an
-                    ' earlier accepted one. For example, with "Red" already added, "Red" is
-                    ' skipped, and with "Dark Red" added, "Red" is skipped too.
-                    If CustomSashColor <> "" And CustomSashColor <> "None" And Not tempFrameColour.Contains(CustomSashColor) Then
+                    ' Contains is a test on the joined string of colours already given a
+                    ' part, each wrapped in "|" marks, so a colour is skipped only when it
+                    ' matches an earlier accepted one. For example, with "Red" already added,
+                    ' "Red" is skipped, but with "Dark Red" added, "Red" still gets a part.
+                    If CustomSashColor <> "" And CustomSashColor <> "None" And Not tempFrameColour.Contains("|" & CustomSashColor & "|") Then
                         Dim PaintPart As New MultilevelBomPart("Paint", 1)
                         PaintPart.Description = "Custom color paint purchased from various suppliers"
                         PaintPart.SpecialOrder = True
@@ -210,11 +210,11 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             SpecialOrderFinishMultiLevelBOM.Instructions.Add(custInstruction)
                         End If
 
-                        tempFrameColour &= CustomSashColor
+                        tempFrameColour &= "|" & CustomSashColor & "|"
 
                     End If
 
-                    If CustomDivLiteBarColor <> "" And CustomDivLiteBarColor <> "None" And Not tempFrameColour.Contains(CustomDivLiteBarColor) Then
+                    If CustomDivLiteBarColor <> "" And CustomDivLiteBarColor <> "None" And Not tempFrameColour.Contains("|" & CustomDivLiteBarColor & "|") Then
                         Dim PaintPart As New MultilevelBomPart("Paint", 1)
                         PaintPart.Description = "Custom color paint purchased from various suppliers"
                         PaintPart.SpecialOrder = True
@@ -239,11 +239,11 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             SpecialOrderFinishMultiLevelBOM.Instructions.Add(custInstruction)
                         End If
 
-                        tempFrameColour &= CustomDivLiteBarColor
+                        tempFrameColour &= "|" & CustomDivLiteBarColor & "|"
 
                     End If
 
-                    If CustomCasingsColor <> "" And CustomCasingsColor <> "None" And Not tempFrameColour.Contains(CustomCasingsColor) Then
+                    If CustomCasingsColor <> "" And CustomCasingsColor <> "None" And Not tempFrameColour.Contains("|" & CustomCasingsColor & "|") Then
                         Dim PaintPart As New MultilevelBomPart("Paint", 1)
                         PaintPart.Description = "Custom color paint purchased from various suppliers"
                         PaintPart.SpecialOrder = True
@@ -268,7 +268,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             SpecialOrderFinishMultiLevelBOM.Instructions.Add(custInstruction)
                         End If
 
-                        tempFrameColour &= CustomCasingsColor
+                        tempFrameColour &= "|" & CustomCasingsColor & "|"
 
                     End If
                 End If
