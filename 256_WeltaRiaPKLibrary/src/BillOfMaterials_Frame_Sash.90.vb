@@ -99,9 +99,9 @@ Partial Public Class BillOfMaterials_Frame_Sash
                    PartCutLength = strHardwareTable & ",Active"
                ElseIf blnTwoWide And strAssemblyDescription = "Sash - Right" And strHinging = "AF" Then
                    PartCutLength = strHardwareTable & ",Fixed"
-               ElseIf blnFourWide And strAssemblyDescription = "Sash - Center/Left" Or strAssemblyDescription = "Sash - Center/Right" Then
+               ElseIf blnFourWide And (strAssemblyDescription = "Sash - Center/Left" Or strAssemblyDescription = "Sash - Center/Right") Then
                    PartCutLength = strHardwareTable & ",Active"
-               ElseIf blnFourWide And strAssemblyDescription = "Sash - Left" Or strAssemblyDescription = "Sash - Right" Then
+               ElseIf blnFourWide And (strAssemblyDescription = "Sash - Left" Or strAssemblyDescription = "Sash - Right") Then
                    PartCutLength = strHardwareTable & ",Fixed"
                End If
            End If
