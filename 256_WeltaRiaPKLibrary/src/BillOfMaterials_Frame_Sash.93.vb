@@ -875,7 +875,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
 
                         oMLS.Add(New TormeVex.MultilevelBomInstruction("Cut Length", CStr(ESB_FrameCutBottomKeeper)))
                         oMLS.Add(New TormeVex.MultilevelBomInstruction("Orientation", "Vertical"))
-                        sMasLine = BOM_CreatePartDescription("Top " & sFrameMaterial, "", ColorLock, "", False)
+                        sMasLine = BOM_CreatePartDescription("Lock " & sFrameMaterial, "", ColorLock, "", False)
                         CreatePartByLookup(oAssembly, "Vinyl Extrusion", sFramePartNumber, sFramePartNumber, sMasLine, lForgent, ColorLock, sFrameMaterial, sProductSequenceCodeFrame, oMLS, Nothing)
                     ElseIf bSplitTopBottom Then
                         oMLS.Add(New TormeVex.MultilevelBomInstruction("Color", BaseColorName))
