@@ -594,7 +594,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     If ComponentPartType = "" Then ComponentPartType = CSSharedFunctions.GetQuestionCurrentBackEndValue(oCom.Windows(0), "Unit", "Replacement Component Part Type", True, "")
                     If ComponentPartType = "Glazing Bead" And SubUnitType = "Bottom" Then
                         If CreatePartGeoBOM_CreatePart( _
-                              PartDescription, PartType, FrameWrapStripLength, PartSubType, 0, CompSettings, _
+                              PartDescription, PartType, "Vinyl Extrusion", PartSubType, 0, CompSettings, _
                               oCom.Windows(0), oAssembly, CompSegs, iSegment, BOMInstruction) Then
                             BOMPart_GB1 = oAssembly.Parts(oAssembly.Parts.Count - 1)
                             AddComponentPartsInstructions_GlazingBead(BOMPart_GB1, oAssembly)
@@ -983,6 +983,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                             BOMPart_CPart.Instructions.Add(oRemAssembly)
                         End If
                     Next
+                    Exit For
                 End If
             Next
             If oRebarAssembly.Parts.Count > 0 Then
