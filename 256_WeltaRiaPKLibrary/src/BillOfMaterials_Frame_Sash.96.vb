@@ -604,7 +604,7 @@ Partial Class BillOfMaterials_Frame_Sash
                             strReplacementComponentType = GetQuestionCurrentBackEndValue(oVsaCom.Windows(0), "Unit", "Replacement Component Part Type")
                         End If
                         If strReplacementComponentType = "Glazing Bead" AndAlso strSubUnitType = "Bottom" Then
-                            If CreatePartGeoBOM_CreatePart(strDescription, strMat_Code, strGlazingBeadFinish, strPartDescription, 0.0, oCompSets, _
+                            If CreatePartGeoBOM_CreatePart(strDescription, strMat_Code, "Vinyl Extrusion", strPartDescription, 0.0, oCompSets, _
                             oVsaCom.Windows.Item(0), oAssembly, oCompSegs, oCompSegment, oInstructionList) Then
                                 Dim oGrandChild_Interlock As MultilevelBomPart = CType(oAssembly.Parts.Item(oAssembly.Parts.Count - 1), MultilevelBomPart)
                                 AddComponentPartsInstructions_GlazingBead(oGrandChild_Interlock, oAssembly)
