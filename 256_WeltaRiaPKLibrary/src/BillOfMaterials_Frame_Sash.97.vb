@@ -280,7 +280,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     oIList.Add(New CommonLibrary.MultilevelBomInstruction("Quantity", CStr(dCPartQty)))
                     oIList.Add(New CommonLibrary.MultilevelBomInstruction("Color", sFrameExtBaseColor))
                     oIList.Add(New CommonLibrary.MultilevelBomInstruction("Orientation", sOrientationType))
-                    CreatePartByLookup(oAssembly, "Vinyl Extrusion", sPartNumber, sPartNumber, sPartDescription, dCPartQty, "Cloud", sPartName, sGroup, oIList, Nothing)
+                    CreatePartByLookup(oAssembly, "Vinyl Extrusion", sPartNumber, sPartNumber, sPartDescription, dCPartQty, sFrameExtBaseColor, sPartName, sGroup, oIList, Nothing)
                 End If
             Else
                 sPartNumber = "MW011"
@@ -330,7 +330,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                 oIList.Add(New CommonLibrary.MultilevelBomInstruction("Cut Length", CStr(dCutLength)))
                 oIList.Add(New CommonLibrary.MultilevelBomInstruction("Quantity", CStr(dCPartQty)))
                 oIList.Add(New CommonLibrary.MultilevelBomInstruction("Orientation", sOrientationType))
-                CreatePartByLookup(oAssembly, "Aluminum Extrusion", sPartNumber, sPartNumber, sPartDescription, 1, "", sPartName, sGroup, oIList, Nothing)
+                CreatePartByLookup(oAssembly, "Aluminum Extrusion", sPartNumber, sPartNumber, sPartDescription, dCPartQty, "", sPartName, sGroup, oIList, Nothing)
                 ' The sash stop is added only on a plain sliding window, and only on the right
                 ' side. dCPartQty is 1 here, from the non-triple branch above. The cut length is
                 ' the height less 3.5625, so a 48 height gives 44.4375.
