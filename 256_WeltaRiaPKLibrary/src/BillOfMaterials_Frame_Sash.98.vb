@@ -313,6 +313,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
          ElseIf sPartOrientation = "LeftSide" And sHinging = "AF" Then
             sPartNumber = "Finishing Strip Exterior"
             dCutLength = CSng(dFrameHeight - 2.34375)
+            dQty = 1
             lstInstructions.Add(New CommonLibrary.MultilevelBomInstruction("Color", CStr(oPartPrefinishColor)))
             lstInstructions.Add(New CommonLibrary.MultilevelBomInstruction("Part Location", "Exterior"))
             lstInstructions.Add(New CommonLibrary.MultilevelBomInstruction("Cut Length", CStr(dCutLength)))
@@ -382,10 +383,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
                lstInstructions.Add(New CommonLibrary.MultilevelBomInstruction("Quantity", CStr(dQty)))
                lstInstructions.Add(New CommonLibrary.MultilevelBomInstruction("Color", sFrameExteriorBaseColor))
                lstInstructions.Add(New CommonLibrary.MultilevelBomInstruction("Orientation", sSpecialOrientation))
-               ' The lookup colour here is the fixed value "Cloud", while the Color instruction
-               ' above carries the exterior base colour. The sill branch passes the exterior base
-               ' colour to both.
-               CreatePartByLookup(oAssembly, "Vinyl Extrusion", sPartCode, sPartCode, sPartDesc, dQty, "Cloud", sPartNumber, sSlopeSill, lstInstructions, Nothing)
+               CreatePartByLookup(oAssembly, "Vinyl Extrusion", sPartCode, sPartCode, sPartDesc, dQty, sFrameExteriorBaseColor, sPartNumber, sSlopeSill, lstInstructions, Nothing)
             End If
          Else
             sPartCode = "MW011"
