@@ -1110,8 +1110,8 @@ Partial Public Class BillOfMaterials_Wrapping
                                 iFoldingDoorOrWindow_gSeg + iMultiSlide_gSeg + iPivotDoor_gSeg Then
                                 bAddPartPerSide = False
                             End If
-                            If iMultiSlide_gSeg > 0 And (strOrientation = "LeftSide" And bContainsExtLeftPocketDoorWindow) Or _
-                                strOrientation = "RightSide" And bContainsExtRightPocketDoorWindow Then
+                            If iMultiSlide_gSeg > 0 And ((strOrientation = "LeftSide" And bContainsExtLeftPocketDoorWindow) Or _
+                                (strOrientation = "RightSide" And bContainsExtRightPocketDoorWindow)) Then
                                 bAddPartPerSide = False
                             End If
                             Dim bSkipExtensionJamb As Boolean = False
@@ -1322,7 +1322,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                 ' segment's settings so both parts are cut to match. The
                                 ' previous segment supplies its last clockwise unit.
                                 If oClsInfoWindowList.oWList.Count > 0 AndAlso strPrevOrientation <> strOrientation AndAlso _
-                                    oSegsWinList_PrevGSeg.Count > 0 AndAlso oSegsWinListCW_NextGSeg.Count > 0 Then
+                                    oSegsWinList_PrevGSeg.Count > 0 AndAlso oSegsWinListCW_PrevGSeg.Count > 0 Then
                                     Dim clsExtJambSettingsPrev As New clsExtensionJambAndAdapterSettings
                                     Dim clsAdapterSettingsPrev As New clsExtensionJambAndAdapterSettings
                                     Dim oFillersPrev As List(Of clsMilenixWoodXJBInfoFillers) = Nothing
