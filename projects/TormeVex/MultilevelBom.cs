@@ -55,6 +55,21 @@ namespace TormeVex
         /// <summary>The workstations (Scheduling.Workstation) the assembly is routed through, in order.</summary>
         public System.Collections.ArrayList Routing { get; set; } = new System.Collections.ArrayList();
 
+        /// <summary>The child assembly of that name; null when there is none.</summary>
+        public MultilevelBom this[string Name]
+        {
+            get
+            {
+                foreach (object item in this)
+                {
+                    MultilevelBom assembly = item as MultilevelBom;
+                    if (assembly != null && assembly.Name == Name)
+                        return assembly;
+                }
+                return null;
+            }
+        }
+
         /// <summary>Adds an instruction of that name and value to the assembly.</summary>
         public void AddMultiLevelInstruction(string Name, object Value)
         {
