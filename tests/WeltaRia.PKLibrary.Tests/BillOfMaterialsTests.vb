@@ -82,4 +82,93 @@ Public Class BillOfMaterialsTests
         Assert.Equal(CSSharedFunctions.GetMD5Checksum(listed), CSSharedFunctions.GetMD5Checksum(reversed))
     End Sub
 
+    <Fact>
+    Public Sub AForgentHungFramesBalanceAndLimiterLocationsStepWithEachSashsOwnCoils()
+        Using database As New LocalDatabase()
+            ' A 60" high Forgent 2.0 double hung with an even sash split and no custom split.
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            Dim windowset As New Windowset With {.Name = "Forgent New Construction (2.0)", .DisplayName = "Double Hung"}
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            asUnit.SeriesName = "Forgent Series"
+            asUnit.Height = 60
+            asUnit.PropertyBag = New Hashtable
+            asUnit.Dimensions = New DimensionList
+            asUnit.Dimensions.Add(New Dimension With {.BackendName = "Sash Split", .CurrentAnswer = New Answer With {.BackendName = "Even", .StringValue = "Even"}})
+            asUnit.DataAccess = database.Open()
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New Hashtable}
+            Dim tree As New DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Double Hung", 0)
+            asUnit.LibraryObject.PropertyBag("SELECT NAME, PARENT FROM Tree WHERE ID = 0") = tree
+            ' Its frame as the Forgent balances leave it: two top coils and four bottom coils moved into Frame Hardware.
+            Dim frame As New MultilevelBom("Frame", 1)
+            Dim hardware As New MultilevelBom("Frame Hardware", 1)
+            For Each coil In {"Coil Top Sash LH", "Coil Top Sash RH", "Coil Bottom Sash LH", "Coil Bottom Sash LH", "Coil Bottom Sash RH", "Coil Bottom Sash RH"}
+                hardware.Parts.Add(New MultilevelBomPart("1100000185", 1) With {.Description = coil})
+            Next
+            frame.Add(hardware)
+            Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1025", "BillOfMaterials_Hardware_Misc", 0)
+
+            bill.GetType().GetMethod("CreateFrameInstructions_ForgentBalanceAndSashStopLocations", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill, New Object() {unit, frame})
+
+            ' Half the unit plus 5 3/16 above, 3 5/16 below; the bottom's two pairs of coils raise it and the limiter a step of 1.5.
+            Assert.Equal("35.1875", frame.Instructions.Item("Top Balance Location").Value)
+            Assert.Equal("34.8125", frame.Instructions.Item("Bottom Balance Location").Value)
+            Assert.Equal("12.75", frame.Instructions.Item("Sash Limiter Location").Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AHung916UnitsBottomSashGetsItsLockBaseAndCover()
+        Using database As New LocalDatabase()
+            ' A #916 double hung, its bill holding a top and a bottom sash.
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            Dim windowset As New Windowset With {.Name = "Double Hung", .DisplayName = "Double Hung"}
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            asUnit.SeriesName = "Classic Series"
+            asUnit.BaseProductType = ProductTypes.DoubleHung
+            asUnit.PropertyBag = New Hashtable
+            asUnit.Dimensions = New DimensionList
+            asUnit.DataAccess = database.Open()
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New Hashtable}
+            Dim tree As New DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Double Hung", 0)
+            asUnit.LibraryObject.PropertyBag("SELECT NAME, PARENT FROM Tree WHERE ID = 0") = tree
+            ' The item master rows of the pivot, keeper, lock base and cover, as the shared functions keep them in the query cache.
+            For Each code In {"5113300", "5162260", "5162100", "5162180"}
+                Dim group As New DataTable
+                group.Columns.Add("Name")
+                group.Rows.Add("BHDDH Hardware")
+                asUnit.LibraryObject.PropertyBag(" SELECT IG.Name FROM Milenix_ItemMasters IM JOIN Milenix_ItemGroups IG ON IM.GroupID = IG.GroupID WHERE Code = '" & code & "'") = group
+                Dim item As New DataTable
+                item.Columns.Add("UOM")
+                item.Rows.Add("EA")
+                asUnit.LibraryObject.PropertyBag(" SELECT * FROM Milenix_ItemMasters WHERE Code = '" & code & "'") = item
+            Next
+            unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit", .Name = "Unit"})
+            unit.QuestionGroups("Unit").Questions.Add(New Question With {.BackendName = "Model", .Visible = True, .CurrentAnswer = New Answer With {.BackendName = "#916", .Visible = True}})
+            Dim bill As New MultilevelBom("Unit", 1)
+            Dim bottom As New MultilevelBom("Sash - Bottom", 1)
+            bill.Add(New MultilevelBom("Sash - Top", 1))
+            bill.Add(bottom)
+            asUnit.MultiLevelBOM.Add(bill)
+            Dim common As New VSACommon With {.WrappingQuestionGroups = New QuestionGroupList, .LibraryObject = asUnit.LibraryObject, .DataAccess = asUnit.DataAccess}
+            common.Windows.Add(unit)
+            asUnit.ParentCommon = common
+
+            ' As the bill of materials runs it, by library ID (PK 1025).
+            asUnit.LibraryObject.RunPKLibraryClassFunction(1025, "BillOfMaterials_Hardware_Misc", "CSAfterCommonBOMCalculated_Hardware_Misc", New Object() {common})
+
+            Assert.Contains(bottom.Parts.Cast(Of MultilevelBomPart), Function(p) p.Description = "Sash Lock Base")
+            Assert.Contains(bottom.Parts.Cast(Of MultilevelBomPart), Function(p) p.Description = "Sash Lock Cover")
+        End Using
+    End Sub
+
 End Class

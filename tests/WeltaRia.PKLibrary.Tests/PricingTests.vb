@@ -139,7 +139,55 @@ Public Class PricingTests
             ' 6 sq ft at 20 is 120, times the tint's 1.5.
             Dim found As Boolean
             Assert.Equal(180.0F, pricing.CustomValue("ReturnImpactGlassPrice", New VSACommon With {.DataAccess = database.Open()}, glass, found))
+
+            ' 25 x 36 is 6.25 sq ft, priced as such and not as a whole 6: 125, times 1.5.
+            DirectCast(glass, AWindow).Width = 25
+            Assert.Equal(187.5F, pricing.CustomValue("ReturnImpactGlassPrice", New VSACommon With {.DataAccess = database.Open()}, glass, found))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub AForgentPanesGlassBasePriceTakesItsFlatHighAltitudeCharge()
+        Using database As New LocalDatabase(
+                "CREATE TABLE AttrPricingGroup (GroupID int, AttributesFormat int)",
+                "CREATE TABLE AttrPricing (GroupID int, PriceCode text, Attr1 text, Attr2 text, Price real, EffectiveDate datetime)",
+                "INSERT INTO AttrPricing VALUES (1679, 'High Altitude', '-', 'Rect', 35, NULL)")
+            Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1017", "Pricing_MM_2021", 0), WeltaRia.PKLibrary.Pricing_MM_2021)
+            Dim data = database.Open()
+            Dim unit As New Window With {.DataAccess = data, .Shape = WindowTypes.Rectangle, .Dimensions = New DimensionList}
+            DirectCast(unit, AWindow).SeriesName = "Forgent Series"
+            Answer(unit, "Unit", "Unit Type", "Complete Unit")
+            Answer(unit, "Glass", "High Altitude", "Yes")
+            Dim glass As New Window With {.DataAccess = data, .ParentWindow = unit}
+            DirectCast(unit, AWindow).SubUnits.Add(glass)
+
+            ' High altitude is a flat 35 a pane, whatever its area.
+            Dim found As Boolean
+            Assert.Equal(35.0F, pricing.CustomValue("ReturnForgentGlassBasePrice", New VSACommon, glass, found))
+            Assert.True(found)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AUnitWithoutAGrillePatternCountsNoLitesOfAnyKind()
+        Dim pricing = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "1018", "Pricing_RH_2021", 0), WeltaRia.PKLibrary.Pricing_RH_2021)
+        Dim unit As New Window
+        Dim glass As New Window With {.ParentWindow = unit}
+        Dim a, b, c, d, e, f, diamond, diamondRadius As Integer
+        pricing.GetNumberOfEachLite(glass, a, b, c, d, e, f, diamond, diamondRadius)
+        Assert.Equal({0, 0, 0, 0, 0, 0, 0, 0}, {a, b, c, d, e, f, diamond, diamondRadius})
+    End Sub
+
+    <Fact>
+    Public Sub ACenterPictureUnitOutsideAWindowsetIsPricedForCoatingWithoutFailing()
+        Dim pricing As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1017", "Pricing_MM_2021", 0)
+        Dim unit As New Window
+        DirectCast(unit, AWindow).ProductConfiguration = CType(1, ProductConfigurations)
+        Answer(unit, "Unit", "Center Picture", "Yes")
+
+        Dim found As Boolean
+        Assert.Equal(0F, pricing.CustomValue("ReturnScreenCoatingPrice", New VSACommon, unit, found))
+        Assert.True(found)
     End Sub
 
 End Class
