@@ -1215,58 +1215,58 @@ Partial Public Class BillOfMaterials_Hardware_Misc
                 ' Only parts tagged with this window's location ID are moved. Each mull post ends
                 ' up with one hardware group per window that put hardware on it.
                 If Not oMasterFrame Is Nothing Then
-                For Each oMLBMull As CommonLibrary.MultilevelBom In oMasterFrame
+                    For Each oMLBMull As CommonLibrary.MultilevelBom In oMasterFrame
 
-                    ' One assembly is made per child of the master frame, named with this window's
-                    ' visual indicator. Two windows sharing a mull post therefore each get their
-                    ' own hardware group. It is attached only when the child is a Mull Post and at
-                    ' least one part was moved into it.
-                    Dim oHardwareMullPost As New CommonLibrary.MultilevelBom(oMLBMull.Name & " Hardware " & SourceWindow.VisualIndicator)
+                        ' One assembly is made per child of the master frame, named with this window's
+                        ' visual indicator. Two windows sharing a mull post therefore each get their
+                        ' own hardware group. It is attached only when the child is a Mull Post and at
+                        ' least one part was moved into it.
+                        Dim oHardwareMullPost As New CommonLibrary.MultilevelBom(oMLBMull.Name & " Hardware " & SourceWindow.VisualIndicator)
 
-                    If oMLBMull.Name.Contains("Mull Post") Then
+                        If oMLBMull.Name.Contains("Mull Post") Then
 
-                        ' The loop body runs only for SourceWindow itself. A window missing from
-                        ' oWindowsList moves nothing.
-                        For Each oSourceWindow As AWindow In oWindowsList
+                            ' The loop body runs only for SourceWindow itself. A window missing from
+                            ' oWindowsList moves nothing.
+                            For Each oSourceWindow As AWindow In oWindowsList
 
-                            If oSourceWindow Is SourceWindow Then
+                                If oSourceWindow Is SourceWindow Then
 
-                                For Each oBOMPart In oMLBMull.Parts
-                                    ' Parts with no Unit Location ID count as belonging to window
-                                    ' 1.1. So on a mull post shared by several windows, an
-                                    ' untagged part is regrouped only while window 1.1 is built.
-                                    ' This is why a Unit Location ID is put on the list before
-                                    ' each snubber, tie bar and lock drive that may land on a
-                                    ' mull.
-                                    Dim sPartLocationId As String = GetInstructionValues(oBOMPart.Instructions("Unit Location ID"))
-                                    If sPartLocationId = "" Then sPartLocationId = "1.1"
-                                    If sPartLocationId = oSourceWindow.VisualIndicator Then
-                                        ' The part class is carried from one part to the next
-                                        ' unless the next part has its own Part Class instruction.
-                                        If oBOMPart.Instructions("Part Class") IsNot Nothing Then
-                                            sWindowPartClass = oBOMPart.Instructions("Part Class").Value
+                                    For Each oBOMPart In oMLBMull.Parts
+                                        ' Parts with no Unit Location ID count as belonging to window
+                                        ' 1.1. So on a mull post shared by several windows, an
+                                        ' untagged part is regrouped only while window 1.1 is built.
+                                        ' This is why a Unit Location ID is put on the list before
+                                        ' each snubber, tie bar and lock drive that may land on a
+                                        ' mull.
+                                        Dim sPartLocationId As String = GetInstructionValues(oBOMPart.Instructions("Unit Location ID"))
+                                        If sPartLocationId = "" Then sPartLocationId = "1.1"
+                                        If sPartLocationId = oSourceWindow.VisualIndicator Then
+                                            ' The part class is carried from one part to the next
+                                            ' unless the next part has its own Part Class instruction.
+                                            If oBOMPart.Instructions("Part Class") IsNot Nothing Then
+                                                sWindowPartClass = oBOMPart.Instructions("Part Class").Value
+                                            End If
+                                            If sWindowPartClass = "Hardware" Then
+                                                Dim oNewBOMPart As New CommonLibrary.MultilevelBomPart
+                                                oNewBOMPart = CopyBOMParts(oNewBOMPart, oBOMPart)
+                                                oHardwareMullPost.Parts.Add(oNewBOMPart)
+                                                ' The original part keeps its place in the mull and
+                                                ' only gets the RemoveAssembly instruction, while the
+                                                ' copy goes into the window's group. The same
+                                                ' oRemoveAssembly object is added to every moved part,
+                                                ' in this loop and in the sash loop, so it must not be
+                                                ' changed for one part.
+                                                oBOMPart.Instructions.Add(oRemoveAssembly)
+                                            End If
                                         End If
-                                        If sWindowPartClass = "Hardware" Then
-                                            Dim oNewBOMPart As New CommonLibrary.MultilevelBomPart
-                                            oNewBOMPart = CopyBOMParts(oNewBOMPart, oBOMPart)
-                                            oHardwareMullPost.Parts.Add(oNewBOMPart)
-                                            ' The original part keeps its place in the mull and
-                                            ' only gets the RemoveAssembly instruction, while the
-                                            ' copy goes into the window's group. The same
-                                            ' oRemoveAssembly object is added to every moved part,
-                                            ' in this loop and in the sash loop, so it must not be
-                                            ' changed for one part.
-                                            oBOMPart.Instructions.Add(oRemoveAssembly)
-                                        End If
-                                    End If
-                                Next
-                                ' The group is attached after the part loop, so it appears only
-                                ' when this window had hardware on that mull post.
-                                If oHardwareMullPost.Parts.Count > 0 Then oMLBMull.Add(oHardwareMullPost)
-                            End If
-                        Next
-                    End If
-                Next
+                                    Next
+                                    ' The group is attached after the part loop, so it appears only
+                                    ' when this window had hardware on that mull post.
+                                    If oHardwareMullPost.Parts.Count > 0 Then oMLBMull.Add(oHardwareMullPost)
+                                End If
+                            Next
+                        End If
+                    Next
                 End If
             End If
 

@@ -608,21 +608,21 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     End If
                 End If
 
-                    ' Shims are added inside the per-segment loop and, for the left sash, after
-                    ' the model test, so every model gets them. Head, sill and two sides give four
-                    ' lines of quantity 8, which is 32 shims.
-                    sFinite = "Glass Shim"
-                    sLetterDesignation = "BDHMW"
-                    sDescription = BOM_CreatePartDescription(sFinite, "", "", "", False)
-                    ' Shim length and quantity are fixed rather than looked up. "1100000241" is
-                    ' passed as the second designation instead of repeating sLetterDesignation.
-                    fLength = 4
-                    fQuantity = 8
+                ' Shims are added inside the per-segment loop and, for the left sash, after
+                ' the model test, so every model gets them. Head, sill and two sides give four
+                ' lines of quantity 8, which is 32 shims.
+                sFinite = "Glass Shim"
+                sLetterDesignation = "BDHMW"
+                sDescription = BOM_CreatePartDescription(sFinite, "", "", "", False)
+                ' Shim length and quantity are fixed rather than looked up. "1100000241" is
+                ' passed as the second designation instead of repeating sLetterDesignation.
+                fLength = 4
+                fQuantity = 8
 
-                    oInstructionList.Add(New MultilevelBomInstruction("Parent Assembly", "Sash"))
-                    oInstructionList.Add(New MultilevelBomInstruction("Cut Length", "" & fLength))
-                    oInstructionList.Add(New MultilevelBomInstruction("Quantity", "" & fQuantity))
-                    CreatePartByLookup(oAssembly, "Vinyl Component", sLetterDesignation, "1100000241", sDescription, fQuantity, "", sFinite, sProductSequenceCode, oInstructionList, Nothing)
+                oInstructionList.Add(New MultilevelBomInstruction("Parent Assembly", "Sash"))
+                oInstructionList.Add(New MultilevelBomInstruction("Cut Length", "" & fLength))
+                oInstructionList.Add(New MultilevelBomInstruction("Quantity", "" & fQuantity))
+                CreatePartByLookup(oAssembly, "Vinyl Component", sLetterDesignation, "1100000241", sDescription, fQuantity, "", sFinite, sProductSequenceCode, oInstructionList, Nothing)
                 If sPartOrientation = "RightSide" Then
                 End If
 

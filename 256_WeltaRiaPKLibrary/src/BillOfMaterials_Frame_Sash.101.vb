@@ -641,22 +641,22 @@ Partial Public Class BillOfMaterials_Frame_Sash
                     End If
                 End If
 
-                    pDesc = "Glass Shim"
-                    m_Part = "BDHMW"
-                    m_SubCategory = BOM_CreatePartDescription(pDesc)
+                pDesc = "Glass Shim"
+                m_Part = "BDHMW"
+                m_SubCategory = BOM_CreatePartDescription(pDesc)
 
 
-                    ' Fixed 4.0 length and quantity 8, repeated for each segment because the shim
-                    ' sits outside the orientation tests. With four segments the left sash
-                    ' gets four shim parts of quantity 8. This sits outside the model test, so
-                    ' left sashes get shims for any model.
-                    nLength = 4.0
-                    m_Quantity = 8.0
+                ' Fixed 4.0 length and quantity 8, repeated for each segment because the shim
+                ' sits outside the orientation tests. With four segments the left sash
+                ' gets four shim parts of quantity 8. This sits outside the model test, so
+                ' left sashes get shims for any model.
+                nLength = 4.0
+                m_Quantity = 8.0
 
-                    oinstList.Add(New MultilevelBomInstruction("Parent Assembly", "Sash"))
-                    oinstList.Add(New MultilevelBomInstruction("Cut Length", CStr(nLength)))
-                    oinstList.Add(New MultilevelBomInstruction("Quantity", CStr(m_Quantity)))
-                    CreatePartByLookup(oAssembly, "Vinyl Component", m_Part, "1100000241", m_SubCategory, m_Quantity, "", pDesc, sCommand, oinstList)
+                oinstList.Add(New MultilevelBomInstruction("Parent Assembly", "Sash"))
+                oinstList.Add(New MultilevelBomInstruction("Cut Length", CStr(nLength)))
+                oinstList.Add(New MultilevelBomInstruction("Quantity", CStr(m_Quantity)))
+                CreatePartByLookup(oAssembly, "Vinyl Component", m_Part, "1100000241", m_SubCategory, m_Quantity, "", pDesc, sCommand, oinstList)
             ElseIf oAssembly.Name = "Sash - Right" Then
 
                 ' The right sash mirrors the left. "Glastra/Wood" must again be tested before

@@ -245,38 +245,38 @@ Partial Public Class BillOfMaterials_Frame_Sash
         ' records whether any window above or below it has no non-blank mull on its left or
         ' right. These flags are group-wide, not limited to the current segment's run.
         If oSMG IsNot Nothing Then
-        For Each oMull As WeltaRia.Mull In oSMG.Mulls
-            'If mull is not blank, then see if any window is next to it
-            If oMull.MullType <> MullTypes.None Then
-                Dim oSMGWindowLists As New WindowList
-                If oMull.MullOrientation = MullOrientations.Vertical AndAlso oMull.Height > 0 Then
-                    'a window is next to this mull, get all top and bottom mulled windows
-                    oSMGWindowLists.AddRange(oMull.TopWindows)
-                    oSMGWindowLists.AddRange(oMull.BottomWindows)
+            For Each oMull As WeltaRia.Mull In oSMG.Mulls
+                'If mull is not blank, then see if any window is next to it
+                If oMull.MullType <> MullTypes.None Then
+                    Dim oSMGWindowLists As New WindowList
+                    If oMull.MullOrientation = MullOrientations.Vertical AndAlso oMull.Height > 0 Then
+                        'a window is next to this mull, get all top and bottom mulled windows
+                        oSMGWindowLists.AddRange(oMull.TopWindows)
+                        oSMGWindowLists.AddRange(oMull.BottomWindows)
 
-                    For Each oAWindow As WeltaRia.AWindow In oSMGWindowLists
-                        Dim bFoundMull As Boolean = False
-                        For Each eLftMull As WeltaRia.Mull In oAWindow.LeftMulls
-                            If eLftMull.MullType <> MullTypes.None Then
-                                bFoundMull = True
+                        For Each oAWindow As WeltaRia.AWindow In oSMGWindowLists
+                            Dim bFoundMull As Boolean = False
+                            For Each eLftMull As WeltaRia.Mull In oAWindow.LeftMulls
+                                If eLftMull.MullType <> MullTypes.None Then
+                                    bFoundMull = True
+                                End If
+                            Next
+                            If bFoundMull = False Then
+                                bLeftWindowExists = True
+                            End If
+                            bFoundMull = False
+                            For Each eRtMull As WeltaRia.Mull In oAWindow.RightMulls
+                                If eRtMull.MullType <> MullTypes.None Then
+                                    bFoundMull = True
+                                End If
+                            Next
+                            If bFoundMull = False Then
+                                bRightWindowExists = True
                             End If
                         Next
-                        If bFoundMull = False Then
-                            bLeftWindowExists = True
-                        End If
-                        bFoundMull = False
-                        For Each eRtMull As WeltaRia.Mull In oAWindow.RightMulls
-                            If eRtMull.MullType <> MullTypes.None Then
-                                bFoundMull = True
-                            End If
-                        Next
-                        If bFoundMull = False Then
-                            bRightWindowExists = True
-                        End If
-                    Next
+                    End If
                 End If
-            End If
-        Next
+            Next
         End If
 
         'IsVistaLuxeInswingSillandFloorSillMaterialisAluminum
