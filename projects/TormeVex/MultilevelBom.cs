@@ -58,16 +58,19 @@ namespace TormeVex
         /// <summary>The child assembly of that name; null when there is none.</summary>
         public MultilevelBom this[string Name]
         {
-            get
+            get { return Named(this, Name); }
+        }
+
+        /// <summary>The assembly of that name among the items; null when there is none.</summary>
+        internal static MultilevelBom Named(System.Collections.IEnumerable items, string Name)
+        {
+            foreach (object item in items)
             {
-                foreach (object item in this)
-                {
-                    MultilevelBom assembly = item as MultilevelBom;
-                    if (assembly != null && assembly.Name == Name)
-                        return assembly;
-                }
-                return null;
+                MultilevelBom assembly = item as MultilevelBom;
+                if (assembly != null && assembly.Name == Name)
+                    return assembly;
             }
+            return null;
         }
 
         /// <summary>Adds an instruction of that name and value to the assembly.</summary>

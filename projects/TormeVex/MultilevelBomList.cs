@@ -9,16 +9,7 @@ namespace TormeVex
         /// <summary>The assembly of that name; Nothing when there is none.</summary>
         public MultilevelBom this[string Name]
         {
-            get
-            {
-                foreach (object item in this)
-                {
-                    MultilevelBom assembly = item as MultilevelBom;
-                    if (assembly != null && assembly.Name == Name)
-                        return assembly;
-                }
-                return null;
-            }
+            get { return MultilevelBom.Named(this, Name); }
         }
     }
 }
