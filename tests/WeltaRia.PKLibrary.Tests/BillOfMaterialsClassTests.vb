@@ -9,28 +9,45 @@ Imports Xunit
 ''' </summary>
 Public Class BillOfMaterialsClassTests
 
-    ''' <summary>A unit whose "Unit Type" answer is the one given, in a window set, group and common of its own.</summary>
-    Private Shared Function UnitOfType(ByVal database As LocalDatabase, ByVal unitType As String) As Window
+    Friend Shared Function Answered(ByVal question As String, ByVal answer As String) As Question
+        Return New Question With {.BackendName = question, .Visible = True, .CurrentAnswer = New Answer With {.BackendName = answer, .Visible = True}}
+    End Function
+
+    ''' <summary>A unit of that product and series with the "Unit" answers given (question, answer, ...), in a window set, group and common of its own.</summary>
+    Friend Shared Function NewUnit(ByVal database As LocalDatabase, ByVal product As String, ByVal series As String, ByVal ParamArray answers As String()) As Window
         Dim unit As New Window
         Dim asUnit As AWindow = unit
-        Dim windowset As New Windowset With {.Name = "Double Hung", .DisplayName = "Double Hung"}
+        Dim windowset As New Windowset With {.Name = product, .DisplayName = product}
         windowset.Windows.Add(unit)
         asUnit.ParentWindowset = windowset
         Dim group As New WindowGroup
         group.WindowSets.Add(windowset)
         windowset.ParentWindowGroup = group
-        asUnit.SeriesName = "Classic Series"
+        asUnit.SeriesName = series
         asUnit.SubUnitName = "Unit"
         asUnit.PropertyBag = New Hashtable
         asUnit.Dimensions = New DimensionList
         asUnit.DataAccess = database.Open()
         asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New Hashtable}
-        unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit"})
-        unit.QuestionGroups("Unit").Questions.Add(New Question With {.BackendName = "Unit Type", .Visible = True, .CurrentAnswer = New Answer With {.BackendName = unitType, .Visible = True}})
+        ' Its product tree node, as the library caches the shared functions' queries.
+        Dim tree As New System.Data.DataTable
+        tree.Columns.Add("NAME")
+        tree.Columns.Add("PARENT", GetType(Integer))
+        tree.Rows.Add(product, 0)
+        asUnit.LibraryObject.PropertyBag("SELECT NAME, PARENT FROM Tree WHERE ID = 0") = tree
+        unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit", .Name = "Unit"})
+        For i As Integer = 0 To answers.Length - 1 Step 2
+            unit.QuestionGroups("Unit").Questions.Add(Answered(answers(i), answers(i + 1)))
+        Next
         Dim common As New VSACommon With {.WrappingQuestionGroups = New QuestionGroupList, .LibraryObject = asUnit.LibraryObject}
         common.Windows.Add(unit)
         asUnit.ParentCommon = common
         Return unit
+    End Function
+
+    ''' <summary>A Classic Series double hung whose "Unit Type" answer is the one given.</summary>
+    Private Shared Function UnitOfType(ByVal database As LocalDatabase, ByVal unitType As String) As Window
+        Return NewUnit(database, "Double Hung", "Classic Series", "Unit Type", unitType)
     End Function
 
     <Fact>

@@ -125,22 +125,8 @@ Public Class BillOfMaterialsTests
     Public Sub AHung916UnitsBottomSashGetsItsLockBaseAndCover()
         Using database As New LocalDatabase()
             ' A #916 double hung, its bill holding a top and a bottom sash.
-            Dim unit As New Window
-            Dim asUnit As AWindow = unit
-            Dim windowset As New Windowset With {.Name = "Double Hung", .DisplayName = "Double Hung"}
-            windowset.Windows.Add(unit)
-            asUnit.ParentWindowset = windowset
-            asUnit.SeriesName = "Classic Series"
+            Dim asUnit As AWindow = BillOfMaterialsClassTests.NewUnit(database, "Double Hung", "Classic Series", "Model", "#916")
             asUnit.BaseProductType = ProductTypes.DoubleHung
-            asUnit.PropertyBag = New Hashtable
-            asUnit.Dimensions = New DimensionList
-            asUnit.DataAccess = database.Open()
-            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New Hashtable}
-            Dim tree As New DataTable
-            tree.Columns.Add("NAME")
-            tree.Columns.Add("PARENT", GetType(Integer))
-            tree.Rows.Add("Double Hung", 0)
-            asUnit.LibraryObject.PropertyBag("SELECT NAME, PARENT FROM Tree WHERE ID = 0") = tree
             ' The item master rows of the pivot, keeper, lock base and cover, as the shared functions keep them in the query cache.
             For Each code In {"5113300", "5162260", "5162100", "5162180"}
                 Dim group As New DataTable
@@ -152,16 +138,13 @@ Public Class BillOfMaterialsTests
                 item.Rows.Add("EA")
                 asUnit.LibraryObject.PropertyBag(" SELECT * FROM Milenix_ItemMasters WHERE Code = '" & code & "'") = item
             Next
-            unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit", .Name = "Unit"})
-            unit.QuestionGroups("Unit").Questions.Add(New Question With {.BackendName = "Model", .Visible = True, .CurrentAnswer = New Answer With {.BackendName = "#916", .Visible = True}})
             Dim bill As New MultilevelBom("Unit", 1)
             Dim bottom As New MultilevelBom("Sash - Bottom", 1)
             bill.Add(New MultilevelBom("Sash - Top", 1))
             bill.Add(bottom)
             asUnit.MultiLevelBOM.Add(bill)
-            Dim common As New VSACommon With {.WrappingQuestionGroups = New QuestionGroupList, .LibraryObject = asUnit.LibraryObject, .DataAccess = asUnit.DataAccess}
-            common.Windows.Add(unit)
-            asUnit.ParentCommon = common
+            Dim common As VSACommon = asUnit.ParentCommon
+            common.DataAccess = asUnit.DataAccess
 
             ' As the bill of materials runs it, by library ID (PK 1025).
             asUnit.LibraryObject.RunPKLibraryClassFunction(1025, "BillOfMaterials_Hardware_Misc", "CSAfterCommonBOMCalculated_Hardware_Misc", New Object() {common})

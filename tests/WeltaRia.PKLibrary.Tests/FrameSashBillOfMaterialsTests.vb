@@ -8,42 +8,6 @@ Imports Xunit
 ''' <summary>256's frame and sash bill of materials (PK library 1026), created by the class factory as the bills run it by ID.</summary>
 Public Class FrameSashBillOfMaterialsTests
 
-    Private Shared Function Answered(ByVal question As String, ByVal answer As String) As Question
-        Return New Question With {.BackendName = question, .Visible = True, .CurrentAnswer = New Answer With {.BackendName = answer, .Visible = True}}
-    End Function
-
-    ''' <summary>A unit of that product and series with the "Unit" answers given (question, answer, ...), in a window set, group and common of its own.</summary>
-    Private Shared Function NewWindow(ByVal database As LocalDatabase, ByVal product As String, ByVal series As String, ByVal ParamArray answers As String()) As Window
-        Dim unit As New Window
-        Dim asUnit As AWindow = unit
-        Dim windowset As New Windowset With {.Name = product, .DisplayName = product}
-        windowset.Windows.Add(unit)
-        asUnit.ParentWindowset = windowset
-        Dim group As New WindowGroup
-        group.WindowSets.Add(windowset)
-        windowset.ParentWindowGroup = group
-        asUnit.SeriesName = series
-        asUnit.SubUnitName = "Unit"
-        asUnit.PropertyBag = New Hashtable
-        asUnit.Dimensions = New DimensionList
-        asUnit.DataAccess = database.Open()
-        asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New Hashtable}
-        ' Its product tree node, as the library caches the shared functions' queries.
-        Dim tree As New System.Data.DataTable
-        tree.Columns.Add("NAME")
-        tree.Columns.Add("PARENT", GetType(Integer))
-        tree.Rows.Add(product, 0)
-        asUnit.LibraryObject.PropertyBag("SELECT NAME, PARENT FROM Tree WHERE ID = 0") = tree
-        unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit", .Name = "Unit"})
-        For i As Integer = 0 To answers.Length - 1 Step 2
-            unit.QuestionGroups("Unit").Questions.Add(Answered(answers(i), answers(i + 1)))
-        Next
-        Dim common As New VSACommon With {.WrappingQuestionGroups = New QuestionGroupList, .LibraryObject = asUnit.LibraryObject}
-        common.Windows.Add(unit)
-        asUnit.ParentCommon = common
-        Return unit
-    End Function
-
     ''' <summary>A rectangular frame's sides in turn: sill, left jamb, head, right jamb.</summary>
     Private Shared Function FrameSides(ByVal width As Single, ByVal height As Single) As CompSegment()
         Dim sides As New List(Of CompSegment)
@@ -74,7 +38,7 @@ Public Class FrameSashBillOfMaterialsTests
     <Fact>
     Public Sub AMullWithNoConnectionOptionKeepsItsMullPostBomWithoutParts()
         Using database As New LocalDatabase()
-            Dim unit As AWindow = NewWindow(database, "Casement", "Classic Series")
+            Dim unit As AWindow = BillOfMaterialsClassTests.NewUnit(database, "Casement", "Classic Series")
             Dim mull As New Mull With {.MullType = MullTypes.FieldMull, .MullOrientation = MullOrientations.Vertical, .Width = 1.5F, .Height = 48,
                                        .VisualIndicator = "Vertical : 1"}
             Dim mulls As New MullList From {mull}
@@ -92,7 +56,7 @@ Public Class FrameSashBillOfMaterialsTests
     <Fact>
     Public Sub EachCasementStopTakesTheNextPartIdentifier()
         Using database As New LocalDatabase()
-            Dim unit As AWindow = NewWindow(database, "Casement", "Heritage Series")
+            Dim unit As AWindow = BillOfMaterialsClassTests.NewUnit(database, "Casement", "Heritage Series")
             unit.Width = 36
             unit.Height = 48
             Dim frame As New MultilevelBom("Frame", 1)
@@ -146,7 +110,7 @@ Public Class FrameSashBillOfMaterialsTests
     Public Sub ALiftAndSlideDoorOfOneSlidingPanelPocketedOnBothSidesGetsItsJambs()
         Using database As New LocalDatabase()
             ' One sliding panel ("S"), stacking left to right into a pocket on each side.
-            Dim unit As AWindow = NewWindow(database, "Lift and Slide Door", "Vivante Windows and Doors",
+            Dim unit As AWindow = BillOfMaterialsClassTests.NewUnit(database, "Lift and Slide Door", "Vivante Windows and Doors",
                                              "Hinging", "S", "Stacking Direction", "Stack Left to Right - ISV", "Pocket", "Pocket on Both Sides")
             unit.ParentWindowset.LayoutQuestions.Add(New Question With {.BackendName = "Number of Panels Wide", .Visible = True, .CurrentFloatValue = 1})
             Dim frame As New MultilevelBom("Frame", 1)
@@ -163,7 +127,7 @@ Public Class FrameSashBillOfMaterialsTests
     Public Sub AVivanteDirectSetJambOfAnUnlistedDetailTakesNoPartNumberFromTheSideBefore()
         Using database As New LocalDatabase()
             ' A detail package the jamb numbers do not list.
-            Dim unit As AWindow = NewWindow(database, "Direct Set", "Vivante Windows and Doors", "Architectural Detail Package", "Colonial")
+            Dim unit As AWindow = BillOfMaterialsClassTests.NewUnit(database, "Direct Set", "Vivante Windows and Doors", "Architectural Detail Package", "Colonial")
             Dim glass As New Window
             unit.SubUnits.Add(glass)
             unit.ParentWrapping = New VSAWrapping
@@ -204,10 +168,10 @@ Public Class FrameSashBillOfMaterialsTests
         Dim unit As New Window
         common.Windows.Add(unit)
         Dim finishes As New QuestionGroup With {.BackendName = "Species-Finish-Color"}
-        finishes.Questions.Add(Answered("Exterior Coating", "Yes"))
-        finishes.Questions.Add(Answered("Exterior Coating Sash Color", "Dark Red"))
-        finishes.Questions.Add(Answered("Exterior Coating Frame Color", "Red"))
-        finishes.Questions.Add(Answered("Extension Jamb & Head and/or Seat Board Finish", "Primed"))
+        finishes.Questions.Add(BillOfMaterialsClassTests.Answered("Exterior Coating", "Yes"))
+        finishes.Questions.Add(BillOfMaterialsClassTests.Answered("Exterior Coating Sash Color", "Dark Red"))
+        finishes.Questions.Add(BillOfMaterialsClassTests.Answered("Exterior Coating Frame Color", "Red"))
+        finishes.Questions.Add(BillOfMaterialsClassTests.Answered("Extension Jamb & Head and/or Seat Board Finish", "Primed"))
         unit.QuestionGroups.Add(finishes)
         ' Stock bow/bay accessories: a stained head or seat board would take a stain part.
         common.MultiLevelBOM.Add(New MultilevelBom("Bow/Bay Accessories", 1))
