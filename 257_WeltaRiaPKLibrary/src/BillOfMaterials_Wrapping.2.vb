@@ -663,7 +663,7 @@ Partial Public Class BillOfMaterials_Wrapping
                     ElseIf (mySegment.Orientation = Orientation.RightSide) Then
                         ecCasingText = "Sill Nose Plug"
                         ecACCColor = "BHDMW"
-                        If ecFrameExteriorColor <> "" Then
+                        If ecExteriorColor <> "" Then
                             Select Case ecExteriorColor
                                 Case "Cloud"
                                     caseTempColor = "White"
@@ -800,7 +800,7 @@ Partial Public Class BillOfMaterials_Wrapping
         Dim cartName As String
         cartName = ""
         ' An empty ecType without the sill frame expander prep leaves the cart name empty.
-        If (ecType <> "" Or ecType = "None") And ecInstallPrep <> "Remove Fin and Drill with Frame Expander" Then
+        If (ecType <> "" Or ecType = "None") And ecInstallPrep <> "Remove Fin and Drill with Sill Frame Expander" Then
             cartName = "Loose | Exterior"
         ElseIf ecInstallPrep = "Remove Fin and Drill with Sill Frame Expander" Then 'added this because we are cutting a sill and we do not need end caps this should go into cart 30 and not 10
             cartName = "10 - Frame Cut Parts"
