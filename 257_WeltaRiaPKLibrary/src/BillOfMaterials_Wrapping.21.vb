@@ -343,9 +343,9 @@ Partial Public Class BillOfMaterials_Wrapping
                     ' The constructor name from mullCounter is replaced here. mullCounters
                     ' holds each kept mull's 1-based position in SMG.Mulls, so the BOM keeps
                     ' the group's numbering even when some mulls belong to another unit.
-                    ' countbowbaymulls steps through mullCounters once for every mull that
-                    ' passes the check above.
-                    bomMullComp.Name = "Mull " & mullCounters(countbowbaymulls)
+                    ' The entry is taken at the mull's own position in
+                    ' mullsNotForMullComponents.
+                    bomMullComp.Name = "Mull " & mullCounters(mullsNotForMullComponents.IndexOf(mull))
                     countbowbaymulls = countbowbaymulls + 1
                     bomMullComp.Description = bomMullComp.Name
                     mullComps.Add(bomMullComp)
