@@ -125,6 +125,8 @@ Partial Public Class BillOfMaterials_Wrapping
             ' Others add no node.
             For Each loopMull_Provided As Mull In ListOfMulls
                 Dim loopMull As Mull = loopMull_Provided
+                Dim lookupIndex As Integer = lookupCount
+                lookupCount += 1
                 If loopMull.MullType <> MullTypes.Unknown Then
                     If loopMull.SelectedMullOption IsNot Nothing Then
                         If loopMull.CurrentAnswer IsNot Nothing Then
@@ -134,11 +136,10 @@ Partial Public Class BillOfMaterials_Wrapping
                             Dim MullCounter As Integer = BOM_GetLooseMullCounter(SMG, loopMull)
                             Dim BOM_Mull As New MultilevelBom("Mull " & BOM_Mull_Count, 1)
                             ' The constructor name is replaced here. The number comes from
-                            ' indexLookupDict, and lookupCount advances only for mulls that reach
-                            ' this point, so each name follows the group position recorded for the
-                            ' matching kept mull.
-                            BOM_Mull.Name = "Mull " & CStr(indexLookupDict(lookupCount))
-                            lookupCount += 1
+                            ' indexLookupDict at this mull's position in ListOfMulls, so each
+                            ' name follows the group position recorded for the matching kept
+                            ' mull.
+                            BOM_Mull.Name = "Mull " & CStr(indexLookupDict(lookupIndex))
                             BOM_Mull.Description = BOM_Mull.Name
                             BOM_MullComponents.Add(BOM_Mull)
                             BOM_ProductName_ConnectionType = loopMull.SelectedMullOption.BackendName
