@@ -113,7 +113,7 @@ Partial Public Class BillOfMaterials_Wrapping
             End Select
 
             ' The part thickness carries over from the previous window when a window matches no
-            ' case below, so the parts use the value from the last window that set one. If no
+            ' case below, and the parts use the deepest value that any window set. If no
             ' window sets it, the value stays 0.
             For Each win As AWindow In oWindows
 
@@ -244,6 +244,7 @@ Partial Public Class BillOfMaterials_Wrapping
                 End If
 
             Next
+            dL_PartThickness = dL_WidthAdjust
 
             'Get widths.
             Dim dL_LengthOfParts As Single = 0
