@@ -248,17 +248,17 @@ Partial Public Class BillOfMaterials_Wrapping
 									If oMull_BeingExamined.StartY < oMull_CorrespondingImport.StartY And oMull_BeingExamined.EndY > oMull_CorrespondingImport.EndY Then
 										oConnectedSteelInfo.s4WayPinLocations.Add(oMull_CorrespondingImport.StartY + (dOverlap / 2))
 									ElseIf oMull_BeingExamined.StartY < oMull_CorrespondingImport.StartY Then
-										oConnectedSteelInfo.s4WayPinLocations.Add(oMull_CorrespondingImport.EndY - (dOverlap / 2))
+										oConnectedSteelInfo.s4WayPinLocations.Add(oMull_CorrespondingImport.StartY + (dOverlap / 2))
 									Else
-										oConnectedSteelInfo.s4WayPinLocations.Add(oMull_BeingExamined.EndY - (dOverlap / 2))
+										oConnectedSteelInfo.s4WayPinLocations.Add(oMull_BeingExamined.StartY + (dOverlap / 2))
 									End If
 								Case MullOrientations.Vertical
 									If oMull_BeingExamined.StartX < oMull_CorrespondingImport.StartX And oMull_BeingExamined.EndX > oMull_CorrespondingImport.EndX Then
 										oConnectedSteelInfo.s4WayPinLocations.Add(oMull_CorrespondingImport.StartX + (dOverlap / 2))
 									ElseIf oMull_BeingExamined.StartX < oMull_CorrespondingImport.StartX Then
-										oConnectedSteelInfo.s4WayPinLocations.Add(oMull_CorrespondingImport.EndX - (dOverlap / 2))
+										oConnectedSteelInfo.s4WayPinLocations.Add(oMull_CorrespondingImport.StartX + (dOverlap / 2))
 									Else
-										oConnectedSteelInfo.s4WayPinLocations.Add(oMull_BeingExamined.EndX - (dOverlap / 2))
+										oConnectedSteelInfo.s4WayPinLocations.Add(oMull_BeingExamined.StartX + (dOverlap / 2))
 									End If
 							End Select
 							Exit For
