@@ -75,7 +75,7 @@ Partial Public Class BillOfMaterials_Wrapping
             Case "Mull"
                 'We need to see if the mull offset is the same on both sides or not... If they are the same, we will do 1 piece.
                 'If they are different, we will do 2 pieces
-                Dim dSurfaceAMullOffset As Single = 0.0#
+                Dim dSurfaceAMullOffset As Single = -999.0F
                 If DV.oWList_SurfaceA IsNot Nothing Then
                     For Each oWindow As AWindow In DV.oWList_SurfaceA
                         If DV.oMull.MullOrientation = MullOrientations.Vertical AndAlso oWindow.StartY < sYLocation AndAlso oWindow.EndY > sYLocation _
@@ -85,7 +85,7 @@ Partial Public Class BillOfMaterials_Wrapping
                         End If
                     Next
                 End If
-                Dim dSurfaceBMullOffset As Single = 0.0#
+                Dim dSurfaceBMullOffset As Single = -999.0F
                 If DV.oWList_SurfaceB IsNot Nothing Then
                     For Each oWindow As AWindow In DV.oWList_SurfaceB
                         If DV.oMull.MullOrientation = MullOrientations.Vertical AndAlso oWindow.StartY < sYLocation AndAlso oWindow.EndY > sYLocation _
