@@ -646,11 +646,11 @@ Partial Public Class BillOfMaterials_Wrapping
                                 compSetReturnSettings.LeftSideO = 1.8125 + dblmullDripCapOffset
                                 compSetReturnSettings.RightSideO = 1.8125 + dblmullDripCapOffset
                             Case "Windquest Series"
-                                dblReturn = 1.9688
-                                compSetReturnSettings.SillO = 1.9688 + dblmullDripCapOffset
+                                dblReturn = 1.625
+                                compSetReturnSettings.SillO = 1.625 + dblmullDripCapOffset
                                 compSetReturnSettings.HeadO = 0
-                                compSetReturnSettings.LeftSideO = 1.9688 + dblmullDripCapOffset
-                                compSetReturnSettings.RightSideO = 1.9688 + dblmullDripCapOffset
+                                compSetReturnSettings.LeftSideO = 1.625 + dblmullDripCapOffset
+                                compSetReturnSettings.RightSideO = 1.625 + dblmullDripCapOffset
                             Case "Forgent Series"
                                 dblReturn = 1.989
                                 compSetReturnSettings.HeadO = 0
