@@ -202,8 +202,10 @@ Partial Public Class BillOfMaterials_Wrapping
                 ' 27.875 is not. A missing width or projection stays 0 and passes its limit.
                 If HeadSeatBoardProj <= 27.875 And HeadSeatBoardOAWdith <= 119.875 Then
                     HeadSeatBoardStock = True
+                    Accessory_ShredAnswer = "Yes"
                 End If
             End If
+            AddNewPartInstruction(extensionJambsPart, extensionJambs, "Stock Part", Accessory_ShredAnswer)
 
 
             Dim HeadSeatBoardPartType As New CommonLibrary.MultilevelBomInstruction("Part Type", "Head and Seat Board")
