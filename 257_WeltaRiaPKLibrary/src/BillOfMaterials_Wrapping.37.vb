@@ -96,7 +96,9 @@ Partial Public Class BillOfMaterials_Wrapping
                 For Each oWindow As AWindow In smg.WIDs
                     Dim BackEndValue As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model")
                     Dim Head As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model").Contains("Push Out")
-                    Return True
+                    If BackEndValue.Contains("Push Out") Then
+                        Return True
+                    End If
                 Next
             End If
         End If
@@ -291,7 +293,7 @@ Partial Public Class BillOfMaterials_Wrapping
                 sUnitCat = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model")
                 sLoc1Profile = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Profile")
                 If sUnitCat.Contains("EP Push Out") Then
-                    For Each oTopWindow As AWindow In oMull.RightWindows
+                    For Each oTopWindow As AWindow In oMull.TopWindows
                         sUnitCat = CSSharedFunctions.GetQuestionCurrentBackEndValue(oTopWindow, "Unit", "Model")
                         sLoc2Profile = CSSharedFunctions.GetQuestionCurrentBackEndValue(oTopWindow, "Unit", "Frame Type")
                         If sLoc2Profile.Contains(" Direct Set") Then
@@ -315,7 +317,7 @@ Partial Public Class BillOfMaterials_Wrapping
             For Each oWindow As AWindow In oMull.BottomWindows
                 sUnitCat = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Model")
                 If sUnitCat.Contains("EP Push Out") Then
-                    For Each oTopWindow As AWindow In oMull.RightWindows
+                    For Each oTopWindow As AWindow In oMull.TopWindows
                         sUnitCat = CSSharedFunctions.GetQuestionCurrentBackEndValue(oTopWindow, "Unit", "Model")
                         If sUnitCat.Contains("EP Push Out") Then
                             Return True
