@@ -413,6 +413,7 @@ Partial Public Class BillOfMaterials_Wrapping
                     Dim casecount As Integer = 0
                     Dim currentnumber As Single = 0
                     For Each currentnumber In templist
+                        If Single.IsNaN(currentnumber) OrElse Single.IsInfinity(currentnumber) Then Continue For
                         casecount = CType(currentnumber, Integer)
                         groupcount += casecount
                     Next
@@ -459,7 +460,7 @@ Partial Public Class BillOfMaterials_Wrapping
                     ls_FrameDepth = ls_JambDepth
                 End If
 
-                If ls_FrameDepth > ls_FrameJambBase Then
+                If CommonConstants.Frac2Num(ls_FrameDepth) > CommonConstants.Frac2Num(ls_FrameJambBase) Then
 
                     For Each lcs_CurSeg As CompSegment In lcs_CompSegments
                         Dim ls_Orientation As String
