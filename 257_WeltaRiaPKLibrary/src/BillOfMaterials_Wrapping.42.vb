@@ -66,7 +66,7 @@ Partial Public Class BillOfMaterials_Wrapping
 
         ' Stop protectors are skipped when the jamb is deeper than the base with jambs applied and
         ' some interior casing chosen, or when the item is a component part kit.
-        If ((JambDepth > WindowsJambBase AndAlso JambApplied = "Yes") And Not CasingTrim = "None") Or replacementItem = "Component Part Kit" Then Exit Sub
+        If ((CommonConstants.Frac2Num(JambDepth) > CommonConstants.Frac2Num(WindowsJambBase) AndAlso JambApplied = "Yes") And Not CasingTrim = "None") Or replacementItem = "Component Part Kit" Then Exit Sub
 
         BoxWidth = 0
         BoxHeight = 0
