@@ -666,6 +666,7 @@ skipmodifiers:
 
                     sBoyd = " " & sJambWidthFraction & " " & BOM_CreatePartDescription(sCasingStopWoodDesc, sExtensionJambSkinPART, SpeciesMakeUp, sOrientation, False)
                     If sOrientation = "Sill" And sExtensionJambLocation = "Yes" Then
+                        bomInstructions.Clear()
                         Continue For
                     End If
 
@@ -1093,9 +1094,8 @@ skipmodifiers:
             End If
         End If
 
-        ' Adds the current bom whenever no "Extension Jambs" BOM exists, whichever name bom
-        ' carries.
-        If common.MultiLevelBOM("Extension Jambs") Is Nothing Then
+        ' Adds the current bom only when it is not already one of the BOMs held by common.
+        If common.MultiLevelBOM("Extension Jambs") IsNot bom AndAlso common.MultiLevelBOM("Interior Casing/Accessories") IsNot bom Then
             common.MultiLevelBOM.Add(bom)
         End If
 
