@@ -457,6 +457,7 @@ Partial Public Class BillOfMaterials_Wrapping
 
                 CasingPart.Description = "Frame Expander" + " " + EndSegment + " " + TrimColorA
                 MBom.Parts.Add(CasingPart)
+                JambWidthForID = SeriesA
                 ' For this frame, head lookups key on the series joined with the rewritten model
                 ' type, for example "Latitude Series-Replacement : 3 1/4" Frame".
                 If unitmodeltype = "Replacement : 3 1/4"" Frame" And EndSegment = "Head" Then JambWidthForID = JambWidthForID + "-" + unitmodeltype
@@ -476,6 +477,7 @@ Partial Public Class BillOfMaterials_Wrapping
                 If CasingPartsAnswer.Contains("Frame Expander") Then
                     Is_Laminated = False
                 End If
+                TrimColorB = ExteriorColorA
                 If Is_Laminated AndAlso InteriorFinishB = "Interior Laminate" Then
                     ' Laminated parts look up their ID with an "exterior/interior" colour pair.
                     TrimColorB &= "/" & InteriorColorB
@@ -558,6 +560,7 @@ Partial Public Class BillOfMaterials_Wrapping
 
                 Next
             Next
+            common.MultiLevelBOM.Add(MBom)
         Else
             common.MultiLevelBOM.Add(MBom)
             If MullIsVendor Then
