@@ -244,8 +244,8 @@ Partial Public Class BillOfMaterials_Wrapping
         Dim iIndexCounter As Integer = 0
 
         If asCompleteMullLengths.Count > 0 Then
-            ' For a single head length over 240 the outer loop runs the pass twice and emits two
-            ' halves. For example, 300 gives two pieces of 150. A length of 240 or less runs once.
+            ' Each head length over 240 is emitted as two halves in a single pass. For example,
+            ' 300 gives two pieces of 150. A length of 240 or less gives one piece.
             ' With several lengths, the exit test only applies after the last length of a pass.
             While itoggleToExit = False
                 For Each MullMeasurement As Single In asCompleteMullLengths
@@ -255,6 +255,7 @@ Partial Public Class BillOfMaterials_Wrapping
                         checkForDripcap = False
                     End If
                     CSLength = MullMeasurement
+                    divideNeeeded = False
                     ' The 1.181 is added before the 240 check, so a head of 239.5 becomes 240.681
                     ' and is halved.
                     If isTeutonic Or isTransom Then
@@ -289,6 +290,10 @@ Partial Public Class BillOfMaterials_Wrapping
                         sIdWithCrimp = sScreenMakeUp
                     End If
                     sVinylHeadDripCapItemDesc = BOM_CreatePartDescription(sComponentName, "", sVinylColor, "", False)
+                    ' CreatePartByLookup clears cli, so the second half gets its own copy.
+                    If divideNeeeded Then
+                        CreatePartByLookup(mBom_WindowComponents, "Vinyl Extrusion", sScreenMakeUp, sIdWithCrimp, sVinylHeadDripCapItemDesc, 1, sVinylColor, sComponentName, sProductSeqCode, CloneMultiLevelBOMInstructionList(cli), Nothing)
+                    End If
                     CreatePartByLookup(mBom_WindowComponents, "Vinyl Extrusion", sScreenMakeUp, sIdWithCrimp, sVinylHeadDripCapItemDesc, 1, sVinylColor, sComponentName, sProductSeqCode, cli, Nothing)
 
                     ' This scans every part in the shared list, including parts added earlier, and
@@ -298,7 +303,7 @@ Partial Public Class BillOfMaterials_Wrapping
                             windowComponent.SpecialOrder = True
                         End If
                     Next
-                    If (iIndexCounter = 2 Or divideNeeeded = False) And checkForDripcap = False Then
+                    If checkForDripcap = False Then
                         itoggleToExit = True
                     End If
                 Next
