@@ -537,7 +537,7 @@ Partial Public Class BillOfMaterials_Wrapping
                         Case "Right"
                             RightMullFound = True
                             RightCount = RightCount + 1
-                            If TheMull.LeftWindows.Count > 0 Then
+                            If TheMull.RightWindows.Count > 0 Then
                                 Dim RightMullWIDTR As AWindow = TheMull.RightWindows(0)
                                 If RightMullWIDTR.RightMulls.Count = 0 Then
                                     If Not (RightMullWIDTR.Dimensions("Frame Short Side") Is Nothing) Then
