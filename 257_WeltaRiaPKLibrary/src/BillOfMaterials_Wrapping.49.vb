@@ -260,7 +260,8 @@ Partial Public Class BillOfMaterials_Wrapping
                         'Assume for now it goes in the vertical mull because its easier, sometimes there are no UI
                         bPartUpdated = True
 
-                    ElseIf ((fTopWinYVal = fRadiusLeftWinLowerEndY) And (fTopWinYVal = fRadiusRightWinLowerEndY)) Then
+                    ElseIf (((fRadiusLeftWinLowerEndY <> fTopWinYVal) And (fTopWinYVal = fRadiusRightWinLowerEndY)) Or _
+                    ((fTopWinYVal <> fRadiusRightWinLowerEndY) And (fTopWinYVal = fRadiusLeftWinLowerEndY))) Then
                         'one sided geometric head
                         bOneSidedRadiusFound = True
                         'Assume for now it goes in the vertical mull because its easier, sometimes there are no UI
