@@ -52,7 +52,7 @@ Partial Public Class BillOfMaterials_Wrapping
                 MullSetShape = "HalfRoundAboveSpringline"
             ElseIf LWindshape = "QuarterRound" And RWindShape = "QuarterRound" Then
                 MullSetShape = "HalfRound"
-            ElseIf LWindshape = "QuarterRound" And RWindShape = "QuarterRound" Then
+            ElseIf (LWindshape = "QuarterRound" And RWindShape = "QuarterRoundAboveSpringline") Or (RWindShape = "QuarterRound" And LWindshape = "QuarterRoundAboveSpringline") Then
                 MullSetShape = "HalfRound"
             ElseIf LWindshape = "QuarterEllipseAboveSpringline" And RWindShape = "QuarterEllipseAboveSpringline" Then
                 MullSetShape = "EllipseAboveSpringline"
