@@ -149,6 +149,7 @@ Partial Public Class BillOfMaterials_Wrapping
             Dim bIsFirstWindowInBOMGrp As Boolean = False
             Dim bAllWindowsInGroupAreTallerThan2Wide As Boolean = False
             Dim bMullConnectorsFactoryApplied As Boolean = False
+            Dim bConnectorsCounted As Boolean = False
             ' The group's window list must be non-empty. Only the first window of the group
             ' collects the group-level loose mulls.
             If CAMullGroup.WIDs(0) Is Common.Windows(0) Then
@@ -194,8 +195,8 @@ Partial Public Class BillOfMaterials_Wrapping
             'ID loose mulls selected have materials....
             Dim iMarker As Integer = 0
             Dim bMullHasMaterials As Boolean = False
-            ' Mulls with no selection, no option or no answer get no sub-BOM and do not advance
-            ' iMarker.
+            ' Mulls with no selection, no option or no answer get no sub-BOM. iMarker advances for
+            ' every mull, so it stays in step with aryLooseMullPlaceInOrder.
             For Each CAMull In aryLooseMulls
                 If CAMull.MullType = MullTypes.NoMullSelected Then
                     'do nothing!
@@ -210,7 +211,6 @@ Partial Public Class BillOfMaterials_Wrapping
                     ' The name built from dShimLength is replaced by the group position taken from
                     ' aryLooseMullPlaceInOrder at iMarker.
                     bom_MullShims.Name = "Mull " & aryLooseMullPlaceInOrder(iMarker)
-                    iMarker += 1
 
                     Dim iLooseMull_Counter_For_This_Mull As Integer = BOM_GetLooseMullCounter(CAMullGroup, CAMull)
                     bom_MullShims.Description = bom_MullShims.Name
@@ -368,14 +368,14 @@ Partial Public Class BillOfMaterials_Wrapping
                                 If Not ConnectorMull Is Nothing And bIsLooseMull = True Then bNeedsMullConnectors = True
                                 If bIsLooseMull = False Then bNeedsMullConnectors = True
 
-                                If bNeedsMullConnectors = True Then
-                                    ' Every mull of the group is scanned here. The scan runs again
-                                    ' for each mull that reaches this point, so the connector, cap
-                                    ' and screw counters keep growing across passes and are
-                                    ' emitted only after the mull loop ends. Every mull in the
-                                    ' group needs a CurrentAnswer here, not only the mulls that
-                                    ' passed the checks above.
+                                If bNeedsMullConnectors = True And bConnectorsCounted = False Then
+                                    bConnectorsCounted = True
+                                    ' Every mull of the group is scanned here, once, at the first
+                                    ' mull that reaches this point. The connector, cap and screw
+                                    ' counters are emitted only after the mull loop ends. Mulls
+                                    ' with no CurrentAnswer are skipped.
                                     For Each loose_mull As Mull In CAMullGroup.Mulls
+                                        If loose_mull.CurrentAnswer Is Nothing Then Continue For
                                         Dim mullAnswerValue As String = loose_mull.CurrentAnswer.BackendName
 
 
@@ -567,12 +567,11 @@ Partial Public Class BillOfMaterials_Wrapping
 
                             If sField_SeriesName = "Windquest Series" AndAlso (sMatName = "Flush - 0""" Or sMatName = "Flush - 0"" Mull Kit") Then
                                 bReinforcedInked = True
-                                ' Strap screws add four per strap of the running total, not of
-                                ' this mull alone. Example: the first flush mull brings straps to
-                                ' 2 and screws to 8; a second brings straps to 4 and screws to 8 +
-                                ' 16 = 24.
+                                ' Strap screws are four per strap of the running total. Example:
+                                ' the first flush mull brings straps to 2 and screws to 8; a
+                                ' second brings straps to 4 and screws to 16.
                                 iNumberOfStraps += 2
-                                iLouverMullCover += iNumberOfStraps * 4
+                                iLouverMullCover = iNumberOfStraps * 4
                                 If CAMull.MullOrientation = MullOrientations.Horizontal Then
                                     iNS3 += 2
                                 Else
@@ -589,7 +588,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                     Else
                                         iNumberOfStraps += 1
                                     End If
-                                    iLouverMullCover += iNumberOfStraps * 4
+                                    iLouverMullCover = iNumberOfStraps * 4
                                 End If
 
                                 If sMatName = "1 1/2"" Spread" Or sMatName = "3"" Spread" Or sMatName = "6"" Spread" Then
@@ -610,7 +609,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                         Case "1 3/8""", "2 5/8"""
                                             acasID_Woodmullreinforcement += "258"
                                             std_WoodMullSize = "2 5/8"""
-                                            If sField_PerformanceLine = "High Performance" And sMatName = "1 1/2"" Then" Then
+                                            If sField_PerformanceLine = "High Performance" And sMatName = "1 1/2"" Spread" Then
                                                 acasID_Woodmullreinforcement += "258HP"
                                                 std_WoodMullSize = "2 5/8"" HP"
                                                 bcas_spreadMullBlocks.ID = "WoodMullReinforcementHP"
@@ -800,6 +799,7 @@ Partial Public Class BillOfMaterials_Wrapping
                         End If
                     End If
                 End If
+                iMarker += 1
             Next
             ' The group-level kit instruction is added unless a factory mull was processed.
             If bNeedsLooseFieldKit = True Then
@@ -814,8 +814,8 @@ Partial Public Class BillOfMaterials_Wrapping
                 ' Connectors, caps and connector screws are emitted only when some mull took
                 ' structural rebar. The straps below are not gated by this.
                 If bHasRebar = True Then
-                    ' Each mull in aryLooseMulls gets its own copy of the group-wide totals,
-                    ' tagged "Mull Connectors n" with its loose-mull counter. When the list is
+                    ' The group-wide totals are emitted once, tagged "Mull Connectors n" with the
+                    ' loose-mull counter of the first mull in aryLooseMulls. When the list is
                     ' empty nothing is emitted, even if counts exist.
                     For Each CAMulls As Mull In aryLooseMulls
                         Dim iLooseMullCounter As Integer = BOM_GetLooseMullCounter(CAMullGroup, CAMulls)
@@ -918,6 +918,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                 AddNewPartInstruction(bcasMullScrews58, bom_CAMulls, "Field Mull Hardware", "True")
                             End If
                         End If
+                        Exit For
                     Next
                 End If
 
@@ -940,6 +941,7 @@ Partial Public Class BillOfMaterials_Wrapping
                     bcasMullStrapScrews.Instructions.Add(instrMullStrapScrews)
                     If bSpreadInked = True Then
                         AddNewPartInstruction(bcasMullStraps, bom_CAMulls, "Field Mull Hardware", "True")
+                        AddNewPartInstruction(bcasMullStrapScrews, bom_CAMulls, "Field Mull Hardware", "True")
                     End If
                 End If
             End If
