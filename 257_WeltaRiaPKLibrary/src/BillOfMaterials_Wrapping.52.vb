@@ -114,7 +114,6 @@ Partial Public Class BillOfMaterials_Wrapping
                     ' third mull of the group even if it is the first one written here.
                     ' AssemblyLookupIDs holds one entry per MullList item, in the same order.
                     BomAssembly.Name = "Mull " & AssemblyLookupIDs(MullEnumerator)
-                    MullEnumerator += 1
                     BomAssembly.Description = BomAssembly.Name
                     TopLevelBom.Add(BomAssembly)
 
@@ -352,7 +351,7 @@ Partial Public Class BillOfMaterials_Wrapping
                                 ' above, for example 8 blocks for 10 screws. Their count goes into
                                 ' the Quantity instruction.
                                 p = Nothing
-                                p = New CommonLibrary.MultilevelBomPart("246691", 1)
+                                p = New CommonLibrary.MultilevelBomPart("246691", BlockCount)
                                 p.Description = "Distance Blocks"
 
                                 'PartInstruction
@@ -870,6 +869,7 @@ Partial Public Class BillOfMaterials_Wrapping
 
 
                 End If
+                MullEnumerator += 1
             Next
 
             ' The top-level loose field mull kit is added only when at least one field mull was
