@@ -215,9 +215,13 @@ Partial Public Class BillOfMaterials_Wrapping
                 If Not currentM.MullType = MullTypes.NoMull Then
                     ' Mulls with no selected option or no current answer are passed over before
                     ' any BOM is made for them.
-                    If currentM.SelectedMullOption Is Nothing OrElse currentM.CurrentAnswer Is Nothing Then Continue For
-                    ' Narrow mull posts get no BOM at all and do not advance the counter.
+                    If currentM.SelectedMullOption Is Nothing OrElse currentM.CurrentAnswer Is Nothing Then
+                        listIndex += 1
+                        Continue For
+                    End If
+                    ' Narrow mull posts get no BOM at all and do not advance numLooseMullCounter.
                     If currentM.SelectedMullOption.BackendName = "Narrow (Mull Post)" Then
+                        listIndex += 1
                         Continue For
                     End If
                     'skip specific mulls
@@ -1059,13 +1063,17 @@ Partial Public Class BillOfMaterials_Wrapping
                                 If SCexpensivelagslip > 0 Then
                                     strPartDescriptionHolder = "BHDMW"
                                     strMullCoverSupportDescriptioHolder = " Standard Mull Bracket"
-                                    partsListForMullBom.Add(New MultilevelBomInstruction("Field Mull Wood/Metal " & looseMullCounterFromSMG, "True"))
+                                    If memFrameType = "FieldMull" Then
+                                        partsListForMullBom.Add(New MultilevelBomInstruction("Field Mull Wood/Metal " & looseMullCounterFromSMG, "True"))
+                                    End If
                                     Dim partDescriptionArguments_BP As String = BOM_CreatePartDescription(strMullCoverSupportDescriptioHolder, "", "")
                                     CreatePartByLookup(multiLevelBom, "Hardware", strPartDescriptionHolder, "1100000086", partDescriptionArguments_BP, SCexpensivelagslip, "", strMullCoverSupportDescriptioHolder, strWindowBOMProductCode, partsListForMullBom)
                                     CreatePartGeoBom_CombineGeoBomParts(multiLevelBom)
                                     strPartDescriptionHolder = "BFSMW"
                                     strMullCoverSupportDescriptioHolder = "10 x 5/8"" PH Flat HD Tek 410 SS SMS"
-                                    partsListForMullBom.Add(New MultilevelBomInstruction("Field Mull Wood/Metal " & looseMullCounterFromSMG, "True"))
+                                    If memFrameType = "FieldMull" Then
+                                        partsListForMullBom.Add(New MultilevelBomInstruction("Field Mull Wood/Metal " & looseMullCounterFromSMG, "True"))
+                                    End If
 
                                     ' Eight screws per standard bracket. With both ends standard
                                     ' that is 16 screws; with one end standard it is 8.
@@ -1460,7 +1468,7 @@ Partial Public Class BillOfMaterials_Wrapping
 
                                     'get sill than jam depth and if sill is minor use long part.
                                     Dim usingLongerAnchors As Boolean = False
-                                    If JambBaseQuestionAnswer < jamb1QuestionAnswer_JambDepth Then
+                                    If JambBase < CommonConstants.Frac2Num(jamb1QuestionAnswer_JambDepth) Then
                                         usingLongerAnchors = True
                                     End If
                                     ' 1100000183 is the longer anchor and 254095 the standard one.
@@ -1665,6 +1673,8 @@ Partial Public Class BillOfMaterials_Wrapping
                             AddNewPartInstruction(vinylmullcover_part, multiLevelBom, "Ship Loose", "Yes")
                         Next
                     End If
+                Else
+                    listIndex += 1
                 End If
 
             Next
