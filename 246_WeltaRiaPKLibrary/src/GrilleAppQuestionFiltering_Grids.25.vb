@@ -177,7 +177,7 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
             If Not r Is Nothing Then
                 ' This returns the named column of the first non-null row, or an empty string
                 ' when there are no rows.
-                strReturn = r.Item(WhichAttr)
+                If Not IsDBNull(r.Item(WhichAttr)) Then strReturn = r.Item(WhichAttr)
                 Exit For
             End If
         Next

@@ -211,7 +211,7 @@ Partial Public Class BillOfMaterials_Frame_Sash
         ' "".
         For Each row As DataRow In oDt.Rows
             If Not row Is Nothing Then
-                sReturnValue = row(WhichAttr)
+                If Not IsDBNull(row(WhichAttr)) Then sReturnValue = row(WhichAttr)
                 Exit For
             End If
         Next

@@ -258,7 +258,7 @@ Partial Public Class BillOfMaterials_Wrapping
     FillAttributeDataset(sqlStatement, dt)
     For Each dRow As DataRow In dt.Rows
       If Not (dRow Is Nothing) Then
-        sReturn = dRow(WhichAttr)
+        If Not IsDBNull(dRow(WhichAttr)) Then sReturn = dRow(WhichAttr)
         Exit For
       End If
     Next

@@ -458,6 +458,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         ' Returns the named column of the first non-null row. No rows gives "".
         For Each oDR As DataRow In oDT.Rows
             If Not oDR Is Nothing Then
+                If IsDBNull(oDR.Item(WhichAttr)) Then Return sRetCode
                 Return CType(oDR.Item(WhichAttr), String)
             End If
         Next

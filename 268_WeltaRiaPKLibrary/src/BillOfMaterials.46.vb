@@ -337,7 +337,7 @@ Partial Public Class BillOfMaterials
 
         For Each r As DataRow In oDT.Rows
             If Not (r Is Nothing) Then
-                ResultVal = r.Item(WhichAttr)
+                If Not IsDBNull(r.Item(WhichAttr)) Then ResultVal = r.Item(WhichAttr)
                 Exit For
             End If
         Next
