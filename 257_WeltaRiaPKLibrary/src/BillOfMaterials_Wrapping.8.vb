@@ -38,7 +38,7 @@ Partial Public Class BillOfMaterials_Wrapping : Inherits VSAPKLibrary
             WoodAddExteriorCasingParts_GetCasingSillOffset = WoodAddExteriorCasingParts_GetCasingSillTrueOffset(strCasingProfile, strBackBandProfile, strWhichCasingPart, strOrientation, oWindow)
             '-----------------------------------------------------------------------------------------------------------------------------------------
             'Heritage xD Offset Exceptions
-            If strUnitFrameType = "Heritage Series" And (strExteriorCasing = "Custom Casing" Or strSillNosing = "Custom Back Band" Or strSillNosing = "Custom Sill Nosing" Or strStandardFlatCasingThick = "No") = False Then
+            If strUnitFrameType = "Heritage Series" And (strExteriorCasing = "Custom Casing" Or strBackBand = "Custom Back Band" Or strSillNosing = "Custom Sill Nosing" Or strStandardFlatCasingThick = "No") = False Then
                 ' This block runs only for Heritage Series with stock casing. Custom casing, a
                 ' custom back band or sill nosing, or a flat casing thickness answer of No keeps
                 ' the base offset.
