@@ -216,11 +216,13 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                 ' run for every top-level entry of every window, each time passing the current
                 ' entry as mbomUnit.
                 Dim blnVLMFieldMull As Boolean = False
-                For Each mullItem As Mull In smgCurrentSMG.Mulls
-                    If mullItem.MullType.ToString = "FieldMull" Then
-                        blnVLMFieldMull = True
-                    End If
-                Next
+                If smgCurrentSMG IsNot Nothing Then
+                    For Each mullItem As Mull In smgCurrentSMG.Mulls
+                        If mullItem.MullType.ToString = "FieldMull" Then
+                            blnVLMFieldMull = True
+                        End If
+                    Next
+                End If
                 If blnVLMFieldMull Then
                     ' True only if every WID in the group is VistaLuxe Collection and not a
                     ' complementary product. The first other WID clears it and stops the scan. A
@@ -915,7 +917,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                 Next
                             ElseIf strSashProductionLine = "Double Hung Assembly" Or strSashProductionLine = "Sliding Window Assembly" Then
                                 Add_1201W_DoubleHungSashAssembly(Common.Windows(intWindowIndex), bomGrille)
-                            ElseIf strSashProductionLine = "Casement Assembly" Or strProductionLine = "Casement Push Out Assembly" Then
+                            ElseIf strSashProductionLine = "Casement Assembly" Or strSashProductionLine = "Casement Push Out Assembly" Then
                                 If strProductTreeName = "Casement/Awning Transom" Then
                                     Add_1194W_CasementTransomAssembly(Common.Windows(intWindowIndex), mbomLevel1)
                                 End If
@@ -1009,7 +1011,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                         Add_1186W_RadiusDirectSetInteriorPartsList(Common.Windows(0), attachedMBOM)
                                     ElseIf strSashWindowProductionLineMull = "Double Hung Assembly" Or strSashWindowProductionLineMull = "Sliding Window Assembly" Then
                                         Add_1203W_DoubleHungFrameAssembly(Common.Windows(0), attachedMBOM)
-                                    ElseIf strSashWindowProductionLineMull = "Casement Assembly" Or strWorkCenterWrap = "Casement Push Out Assembly" Then
+                                    ElseIf strSashWindowProductionLineMull = "Casement Assembly" Or strSashWindowProductionLineMull = "Casement Push Out Assembly" Then
 
                                         If strProductTreeName = "Casement/Awning Transom" Then
                                             Add_1194W_CasementTransomAssembly(Common.Windows(0), attachedMBOM)

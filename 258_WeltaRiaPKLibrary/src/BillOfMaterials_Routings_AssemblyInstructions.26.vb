@@ -194,7 +194,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         Dim sInstructionValue As String = "None"
         Dim sInstruction2Value As String = "None"
 
-        If oSMG.Mulls.Count > 0 Then
+        If oSMG IsNot Nothing AndAlso oSMG.Mulls.Count > 0 Then
             Dim bHasFactory As Boolean = CheckIfAnyMullsByType(Common, "FactoryMull")
             Dim bHasField As Boolean = CheckIfAnyMullsByType(Common, "FieldMull")
             Dim bHasVisual As Boolean = CheckIfAnyMullsByType(Common, "AlignedWith")
@@ -300,7 +300,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
     ''' </summary>
     Private Sub AddMullingCategoryInstruction_Wood(ByVal Common As VSACommon, ByVal oSMG As MullHelpers.SubMullGroup, ByVal oAssembly As CommonLibrary.MultilevelBom)
         Dim sMullCategory As String = ""
-        If oSMG.Mulls.Count > 0 Then
+        If oSMG IsNot Nothing AndAlso oSMG.Mulls.Count > 0 Then
             Dim bFieldMark As Boolean = False
             Dim bVisualMark As Boolean = False
 
@@ -334,7 +334,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
     ''' </summary>
     Private Sub AddMullTypeInstructions_Wood(ByVal Common As VSACommon, ByVal oSMG As MullHelpers.SubMullGroup, ByVal oAssembly As CommonLibrary.MultilevelBom)
         Dim sMullingSummary As String = "None"
-        If oSMG.Mulls.Count > 0 Then
+        If oSMG IsNot Nothing AndAlso oSMG.Mulls.Count > 0 Then
             Dim bHasFactory As Boolean = CheckIfAnyMullsByType(Common, "FactoryMull")
             Dim bHasField As Boolean = CheckIfAnyMullsByType(Common, "FieldMull")
             Dim bHasVisual As Boolean = CheckIfAnyMullsByType(Common, "AlignedWith")
