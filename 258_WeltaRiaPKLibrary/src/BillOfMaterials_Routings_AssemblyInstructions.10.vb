@@ -149,6 +149,11 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                 End If
             Next
 
+        End If
+
+        sSashCutLength = 0
+        If oAssembly.Name.Contains("Top") Or oAssembly.Name.Contains("Bottom") Then
+            ' Double hung sashes take no stile handle location.
         ElseIf oAssembly.Name.Contains("Left") Then
             If sHingingQuestionValue = "AF" Then
                 For Each oPart As MultilevelBomPart In oAssembly.Parts
