@@ -82,7 +82,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         ' Numeric values also get a "(Fractional Inches)" companion, except for the names
         ' listed here. Those names hold counts, sort keys, angles, identifiers and similar
         ' non-length numbers. IsNumeric is tested first, so CSng does not fail.
-        If (IsNumeric(strValue) And Not strInstructionName.Contains("Profile") And Not strInstructionName.Contains("Quantity") And Not strInstructionName.Contains("Sort") And Not strInstructionName.Contains("Angle") And Not strInstructionName.Contains(" - ") And strInstructionName <> "MPU Units" And Not strInstructionName.Contains("Leadtime") And Not strInstructionName.Contains("Unit Location ID") And Not strInstructionName.Contains("Bottom Glass Percentage") And strInstructionName <> "Station Then" And Not strInstructionName.Contains("1128M") And Not strInstructionName.Contains("Sash Clamp Barcode")) Then
+        If (IsNumeric(strValue) And Not strInstructionName.Contains("Profile") And Not strInstructionName.Contains("Quantity") And Not strInstructionName.Contains("Sort") And Not strInstructionName.Contains("Angle") And Not strInstructionName.Contains(" - ") And strInstructionName <> "MPU Units" And Not strInstructionName.Contains("Leadtime") And Not strInstructionName.Contains("Unit Location ID") And Not strInstructionName.Contains("Bottom Glass Percentage") And strInstructionName <> "Station" And Not strInstructionName.Contains("1128M") And Not strInstructionName.Contains("Sash Clamp Barcode")) Then
             AddNewFractionalAssemblyInstruction(oAssembly, strInstructionName, CSng(strValue))
         End If
     End Sub
@@ -94,7 +94,11 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         strValue = GeneralMath.ConvertDecimalToFraction(sValue, 0.015625F, GeneralMath.RoundDirection.Nearest) & Chr(34)
         ' A leading space is removed so the text starts with its first character.
         If strValue.StartsWith(" ") Then strValue = strValue.Remove(0, 1)
-        oAssembly.Instructions.Add(New MultilevelBomInstruction(strInstructionName & " (Fractional Inches)", strValue))
+        If Not oAssembly.Instructions(strInstructionName & " (Fractional Inches)") Is Nothing Then
+            oAssembly.Instructions(strInstructionName & " (Fractional Inches)").Value = strValue
+        Else
+            oAssembly.Instructions.Add(New MultilevelBomInstruction(strInstructionName & " (Fractional Inches)", strValue))
+        End If
     End Sub
     '------------------------------------------------------------------
     Private Sub AddNewPartInstruction(ByVal oPart As MultilevelBomPart, ByVal strInstructionName As String, ByVal strValue As String)
