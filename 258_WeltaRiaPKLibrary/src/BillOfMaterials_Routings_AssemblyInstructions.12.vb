@@ -350,12 +350,10 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                             sawProcessCode_NPI &= "*"
                                             Dim weldProcessCode As New MultilevelBomInstruction("Welder Process Code", sawProcessCode_NPI)
                                             multiLvlBomPrt.Instructions.Add(weldProcessCode)
-                                            ' sawWeldProcessCode and weldColorCode are declared
-                                            ' once per window and are never reset between
-                                            ' groups. The group-level instructions near the end
-                                            ' of the group loop therefore carry the last code
-                                            ' set anywhere earlier in the window, which can come
-                                            ' from a previous group.
+                                            ' sawWeldProcessCode and weldColorCode are cleared
+                                            ' after each group, so the group-level instructions
+                                            ' near the end of the group loop carry only the last
+                                            ' code set within that group.
                                             sawWeldProcessCode = sawProcessCode_NPI
 
                                         End If
@@ -1313,6 +1311,9 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                             multiLvlBom.Instructions.Add(bomWeldColorCode_NPI)
 
                         End If
+
+                        sawWeldProcessCode = ""
+                        weldColorCode = ""
 
                     End If
 
