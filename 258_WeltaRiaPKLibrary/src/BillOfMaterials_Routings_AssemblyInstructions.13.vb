@@ -309,7 +309,8 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         Dim lbIsUnevenSash As Boolean = False
         Dim lcSashSplit
         ' Any split other than "Even" counts as uneven here, including 1/3 - 1/3.
-        If oWindow.Dimensions IsNot Nothing AndAlso oWindow.Dimensions("Sash Split") IsNot Nothing Then
+        If oWindow.Dimensions IsNot Nothing AndAlso oWindow.Dimensions("Sash Split") IsNot Nothing _
+                AndAlso oWindow.Dimensions("Sash Split").CurrentAnswer IsNot Nothing Then
             lcSashSplit = oWindow.Dimensions("Sash Split").CurrentAnswer.ToString
             If lcSashSplit <> "Even" Then
                 lbIsUnevenSash = True
