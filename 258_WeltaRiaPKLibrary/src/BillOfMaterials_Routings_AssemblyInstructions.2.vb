@@ -320,8 +320,8 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                 ' field mull when it is on any side of the mull, or when the
                                 ' mull is the first entry of one of the unit's side lists. The
                                 ' search stops at the first match.
-                                If SM.LeftWindows Is Common.Windows(v) Or SM.RightWindows Is Common.Windows(v) Or _
-                                   SM.TopWindows Is Common.Windows(v) Or SM.BottomWindows Is Common.Windows(v) Or _
+                                If SM.LeftWindows.Contains(Common.Windows(v)) Or SM.RightWindows.Contains(Common.Windows(v)) Or _
+                                   SM.TopWindows.Contains(Common.Windows(v)) Or SM.BottomWindows.Contains(Common.Windows(v)) Or _
                                    ((Common.Windows(v).LeftMulls.Count > 0) AndAlso SM Is Common.Windows.Item(v).LeftMulls.Item(0)) Or _
                                    ((Common.Windows(v).RightMulls.Count > 0) AndAlso SM Is Common.Windows.Item(v).RightMulls.Item(0)) Or _
                                    ((Common.Windows(v).TopMulls.Count > 0) AndAlso SM Is Common.Windows.Item(v).TopMulls.Item(0)) Or _
@@ -2035,7 +2035,7 @@ Finished:
                         Dim tmptxt As String = GetInstructionValues(wb.Instructions("Window Opening Control Device Applied"))
                         If tmptxt.Length > 0 Then WOCDTXT.Value += w.VisualIndicator & ": " & tmptxt & ", "
                         Dim tmptxt1 As String = GetInstructionValues(wb.Instructions("Window Opening Control Device"))
-                        If tmptxt.Length > 0 Then WOCDTXT1.Value = tmptxt1
+                        If tmptxt1.Length > 0 Then WOCDTXT1.Value = tmptxt1
                     Next
                 Next
                 ' If no unit reported "Yes", the whole value becomes "No". Otherwise the
