@@ -417,11 +417,11 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         'Find the MBOM entry for the SPL parts list
         Dim oSpecialInstruction2 As New MultilevelBomInstruction("1045M - Hung Sash Saw Parts List", "")
         ' The saw parts list takes its value from the assembly's Cart Name. It is only added when
-        ' that name exists and is not empty.
+        ' AddInstruction is set and that name exists and is not empty.
         If Not oAssembly.Instructions("Cart Name") Is Nothing Then
             oSpecialInstruction2.Value = oAssembly.Instructions("Cart Name").Value
         End If
-        If Not oSpecialInstruction2.Value = "" Then
+        If AddInstruction And Not oSpecialInstruction2.Value = "" Then
             oPart.Instructions.Add(oSpecialInstruction2)
         End If
         ' The welder profile instruction is added whether or not the saw parts list was.
