@@ -272,8 +272,8 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
             End If
 
             'For windquest center locks will always be centered
-            If (oRebarLengthMlbInstruction2.Value = "Lock Rails" Or oRebarLengthMlbInstruction2.Value = "Lock Rails") Then
-                ' A Windquest lock rail with exactly one lock gets its lock centered at half the
+            If (oRebarLengthMlbInstruction2.Value = "Lock Rails" Or oRebarLengthMlbInstruction2.Value = "Lock Stiles") Then
+                ' A Windquest lock rail or lock stile with exactly one lock gets its lock centered at half the
                 ' numeric Cut Length, for example 30.5 gives 15.25. No Lock Location is added when
                 ' Cut Length is missing or not numeric.
                 If oWindow.SeriesName = "Windquest Series" And sLockQuantity = "1" Then
@@ -348,7 +348,8 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         Dim sRebarLength As String
 
         For Each oPart As MultilevelBomPart In oAssembly.Parts
-            If sWindowType.Contains("Lock Rail") Or sWindowType.Contains("Keeper Rail") Or sWindowType.Contains("Lock Stile") Or sWindowType.Contains("Keeper Stile") Then
+            Dim sPartTypeSort As String = If(oPart.Instructions.Item("Part Type Sort") Is Nothing, "", oPart.Instructions.Item("Part Type Sort").Value)
+            If sPartTypeSort.Contains("Lock Rail") Or sPartTypeSort.Contains("Keeper Rail") Or sPartTypeSort.Contains("Lock Stile") Or sPartTypeSort.Contains("Keeper Stile") Then
                 sRebarLength = ""
                 ' The rebar length is searched in grandchild assemblies named with "Rebar" under
                 ' subassemblies named with "Sash Cut Parts". The same instruction is then added to
@@ -362,7 +363,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                         If oGreatGrandChild.Instructions.Item("Part Type") IsNot Nothing Then
                                             If oGreatGrandChild.Instructions.Item("Part Type").Value.Contains("Rebar") Then
                                                 If oGreatGrandChild.Instructions.Item("Rebar Location") IsNot Nothing Then
-                                                    If oGreatGrandChild.Instructions.Item("Rebar Location").Value = sWindowType Then
+                                                    If oGreatGrandChild.Instructions.Item("Rebar Location").Value = sPartTypeSort Then
                                                         If oGreatGrandChild.Instructions.Item("Cut Length (Fractional Inches)") IsNot Nothing Then
                                                             sRebarLength = oGreatGrandChild.Instructions.Item("Cut Length (Fractional Inches)").Value
                                                             ' Exit For leaves only the innermost loop. A later
