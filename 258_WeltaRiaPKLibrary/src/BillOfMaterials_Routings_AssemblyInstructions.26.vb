@@ -114,13 +114,13 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                         If sWidsTop.EndsWith(",") Then sWidsTop = sWidsTop.Remove(sWidsTop.Length - 1, 1)
                         If sWidsBottom.EndsWith(",") Then sWidsBottom = sWidsBottom.Remove(sWidsBottom.Length - 1, 1)
 
-                        ' Side texts are appended with no separator between them. Left B and
-                        ' top D on window A give "A=Field Mulled to B On LeftD On Top".
+                        ' Side texts are separated by a comma. Left B and top D on window A
+                        ' give "A=Field Mulled to B On Left, D On Top".
                         sInstruction2Value = sInstruction2Value + sVisualIndicator + "=Field Mulled to "
                         If sWidsLeft <> "" Then sInstruction2Value = sInstruction2Value + sWidsLeft + " On Left"
-                        If sWidsRight <> "" Then sInstruction2Value = sInstruction2Value + sWidsRight + " On Right"
-                        If sWidsTop <> "" Then sInstruction2Value = sInstruction2Value + sWidsTop + " On Top"
-                        If sWidsBottom <> "" Then sInstruction2Value = sInstruction2Value + sWidsBottom + " On Bottom"
+                        If sWidsRight <> "" Then sInstruction2Value = sInstruction2Value + If(sInstruction2Value.EndsWith("=Field Mulled to "), "", ", ") + sWidsRight + " On Right"
+                        If sWidsTop <> "" Then sInstruction2Value = sInstruction2Value + If(sInstruction2Value.EndsWith("=Field Mulled to "), "", ", ") + sWidsTop + " On Top"
+                        If sWidsBottom <> "" Then sInstruction2Value = sInstruction2Value + If(sInstruction2Value.EndsWith("=Field Mulled to "), "", ", ") + sWidsBottom + " On Bottom"
                         ' Window entries are separated by " - ". The last three characters are
                         ' trimmed after the loop, so two entries read "A=Field Mulled to B On
                         ' Left - B=Field Mulled to A On Right".
@@ -268,9 +268,9 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 
                         sInstruction2Value = sInstruction2Value + sVisualIndicator + "=Field Mulled to "
                         If sWidsLeft <> "" Then sInstruction2Value = sInstruction2Value + sWidsLeft + " On Left"
-                        If sWidsRight <> "" Then sInstruction2Value = sInstruction2Value + sWidsRight + " On Right"
-                        If sWidsTop <> "" Then sInstruction2Value = sInstruction2Value + sWidsTop + " On Top"
-                        If sWidsBottom <> "" Then sInstruction2Value = sInstruction2Value + sWidsBottom + " On Bottom"
+                        If sWidsRight <> "" Then sInstruction2Value = sInstruction2Value + If(sInstruction2Value.EndsWith("=Field Mulled to "), "", ", ") + sWidsRight + " On Right"
+                        If sWidsTop <> "" Then sInstruction2Value = sInstruction2Value + If(sInstruction2Value.EndsWith("=Field Mulled to "), "", ", ") + sWidsTop + " On Top"
+                        If sWidsBottom <> "" Then sInstruction2Value = sInstruction2Value + If(sInstruction2Value.EndsWith("=Field Mulled to "), "", ", ") + sWidsBottom + " On Bottom"
                         sInstruction2Value = sInstruction2Value + " - "
                     End If
                 Next
@@ -372,9 +372,9 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                 If oMull.SelectedMullOption IsNot Nothing Then
                     If sMullConnectionSummary.Length = 0 Then
                         sMullConnectionSummary = oMull.SelectedMullOption.DisplayName
-                    ElseIf sMullConnectionSummary.Contains(oMull.SelectedMullOption.DisplayName) = False And sMullConnectionSummary.Contains("Mix of") = False Then
+                    ElseIf SummaryHasName(sMullConnectionSummary, oMull.SelectedMullOption.DisplayName) = False And sMullConnectionSummary.Contains("Mix of") = False Then
                         sMullConnectionSummary = "Mix of " & sMullConnectionSummary & " & " & oMull.SelectedMullOption.DisplayName
-                    ElseIf sMullConnectionSummary.Contains(oMull.SelectedMullOption.DisplayName) = False Then
+                    ElseIf SummaryHasName(sMullConnectionSummary, oMull.SelectedMullOption.DisplayName) = False Then
                         sMullConnectionSummary = sMullConnectionSummary & " & " & oMull.SelectedMullOption.DisplayName
                     End If
                 End If
@@ -392,9 +392,9 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                 If oMull.CurrentAnswer IsNot Nothing Then
                     If sMullWidth.Length = 0 Then
                         sMullWidth = oMull.CurrentAnswer.DisplayName
-                    ElseIf sMullWidth.Contains(oMull.CurrentAnswer.DisplayName) = False And sMullWidth.Contains("Mix of") = False Then
+                    ElseIf SummaryHasName(sMullWidth, oMull.CurrentAnswer.DisplayName) = False And sMullWidth.Contains("Mix of") = False Then
                         sMullWidth = "Mix of " & sMullWidth & " & " & oMull.CurrentAnswer.DisplayName
-                    ElseIf sMullWidth.Contains(oMull.CurrentAnswer.DisplayName) = False Then
+                    ElseIf SummaryHasName(sMullWidth, oMull.CurrentAnswer.DisplayName) = False Then
                         sMullWidth = sMullWidth & " & " & oMull.CurrentAnswer.DisplayName
                     End If
                 End If
@@ -407,6 +407,11 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
             End If
         End If
     End Sub
+
+    Private Function SummaryHasName(ByVal sSummary As String, ByVal sName As String) As Boolean
+        If sSummary.StartsWith("Mix of ") Then sSummary = sSummary.Substring(7)
+        Return Array.IndexOf(sSummary.Split(New String() {" & "}, StringSplitOptions.None), sName) >= 0
+    End Function
 
 #End Region
 
