@@ -230,13 +230,13 @@ Partial Class BillOfMaterials_Routings_AssemblyInstructions
 
                 Dim oCurrentSMG As MullHelpers.SubMullGroup
 
-                oCurrentSMG = MullHelpers.GetSMGFromWindow(vsaParent.Windows(0))
+                oCurrentSMG = MullHelpers.GetSMGFromWindow(oWindow)
                 Dim blnFieldMulls As Boolean = False
                 ' Field mulls count only within this window's sub mull group. They must reference
                 ' this window, or be the first mull in one of the window's side lists.
                 For Each oMull As Mull In oCurrentSMG.Mulls
                     If oMull.MullType.ToString = "FieldMull" Then
-                        If oMull.LeftWindows Is oWindow Or oMull.RightWindows Is oWindow Or oMull.TopWindows Is oWindow Or oMull.BottomWindows Is oWindow _
+                        If oMull.LeftWindows.Contains(oWindow) Or oMull.RightWindows.Contains(oWindow) Or oMull.TopWindows.Contains(oWindow) Or oMull.BottomWindows.Contains(oWindow) _
                             Or (oWindow.LeftMulls.Count > 0 AndAlso oMull Is oWindow.LeftMulls(0)) _
                             Or (oWindow.RightMulls.Count > 0 AndAlso oMull Is oWindow.RightMulls(0)) _
                             Or (oWindow.TopMulls.Count > 0 AndAlso oMull Is oWindow.TopMulls(0)) _
