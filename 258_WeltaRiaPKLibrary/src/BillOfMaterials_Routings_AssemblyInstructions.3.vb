@@ -323,7 +323,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                 ElseIf bForgent1 And (bDoubleHungMullWindow Or bDoubleSliderMullWindow Or bTripleSliderMullWindow Or bDoubleHungStudioMullWindow) And (strMullType = "V707" Or strMullType = "Impact") Then
                                     strItemMasterPartNumber = "1100000622"
                                     strDescription = "Forgent_1.0 DH_Sliding_Window_Impact_Mull"
-                                ElseIf (bForgent1 And bDoubleHungDirectSet Or bCasementDirectSet) And (strMullType = "V707" Or strMullType = "Impact") Then
+                                ElseIf (bForgent2 And bDoubleHungDirectSet Or bCasementDirectSet) And (strMullType = "V707" Or strMullType = "Impact") Then
                                     strItemMasterPartNumber = "1100000623"
                                     strDescription = "Forgent_2.0_Direct_Set_Impact_Mull"
                                 ElseIf (bCasementMullWindow Or bAwningMullWindow Or bCsAw_DS_AssemblyWindow) And (strMullType = "V707" Or strMullType = "Impact") Then
