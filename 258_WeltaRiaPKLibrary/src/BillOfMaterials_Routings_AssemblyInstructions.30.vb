@@ -323,6 +323,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 						' set several flags.
 						If oMull.MullType = MullTypes.FactoryMull Then
 							If Not IsNothing(oMull.SelectedMullOption) Then
+								blnFactoryMullToken = True
 								'  Factory mull 
 								If oMull.SelectedMullOption.BackendName = "V707" Or oMull.SelectedMullOption.BackendName = "Impact" Then
 									blnV707MullToken = True
@@ -363,12 +364,12 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 					'Field Mull
 					blnFieldMullToken = False
 					' Field mulls come from the window's sub-mull group only. A mull matches
-					' if any side's window reference is this window, or if it is the window's
+					' if any side's window list contains this window, or if it is the window's
 					' first mull on any side. The first match ends the search.
 					For Each oMull As Mull In oSMG.Mulls
 						If (oMull.MullType.ToString = "FieldMull") Then    'NOTE: Frame members are excluded because only concerned about window operations
 
-							Dim blnCheckMull As Boolean = oMull.LeftWindows Is oWindow Or oMull.RightWindows Is oWindow Or oMull.TopWindows Is oWindow Or oMull.BottomWindows Is oWindow
+							Dim blnCheckMull As Boolean = oMull.LeftWindows.Contains(oWindow) Or oMull.RightWindows.Contains(oWindow) Or oMull.TopWindows.Contains(oWindow) Or oMull.BottomWindows.Contains(oWindow)
 
 							If blnCheckMull Or (oWindow.LeftMulls.Count > 0 AndAlso oMull Is oWindow.LeftMulls(0)) Or (oWindow.RightMulls.Count > 0 AndAlso oMull Is oWindow.RightMulls(0)) _
 							   Or (oWindow.TopMulls.Count > 0 AndAlso oMull Is oWindow.TopMulls(0)) Or (oWindow.BottomMulls.Count > 0 AndAlso oMull Is oWindow.BottomMulls(0)) Then
