@@ -164,7 +164,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                     CheckCBFlag = mlbBOM.Instructions("Paint Before Glass").Value
                                 Else
                                     'CASE NO 1122
-                                    AddPaintBeforeGlassInstruction(Common.Windows(0), mlbBOM)
+                                    AddPaintBeforeGlassInstruction(Common.Windows(i), mlbBOM)
                                     If mlbBOM.Instructions("Paint Before Glass") IsNot Nothing Then
                                         CheckCBFlag = mlbBOM.Instructions("Paint Before Glass").Value
                                     End If
@@ -286,6 +286,9 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                     ' DeliverToInstruction object is not attached.
                                     AddNewAssemblyInstruction(ChildBomItem, DeliverToInstruction.Name, "Specials")
                                     Dim Color As MultilevelBomInstruction = New MultilevelBomInstruction("Paint Shop-Color", ExteriorCoatingColor_PDL)
+                                    If (Color.Value = "Custom") Then
+                                        Color.Value &= "-" & CustomColor
+                                    End If
                                     ChildBomItem.Instructions.Add(Color)
                                     If (Unit_PaintNotesInstruction <> "") Then
                                         ChildBomItem.Instructions.Add(AssemblyPaintLabelInstruction)
