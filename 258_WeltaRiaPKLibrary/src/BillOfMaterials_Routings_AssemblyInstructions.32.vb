@@ -16,7 +16,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
             If CSSharedFunctions.CC_IsForgentDirectSet(oWindow) Then
                 If CSSharedFunctions.CC_IsForgent1_0(oWindow) Then
 
-                ElseIf oPart.Instructions("Cut Length").Value Is Nothing Then
+                ElseIf oPart.Instructions("Cut Length") Is Nothing OrElse oPart.Instructions("Cut Length").Value Is Nothing Then
                 ElseIf CDbl(oPart.Instructions("Cut Length").Value) > 4 Then 'D13475
                 Else
                     ' Reached only for a direct-set shim that is not Forgent 1.0 and is 4 or
@@ -238,8 +238,8 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                         Case "1124" : strPartGroup = "20 - Wood Glazing Bead"
                         Case "1448" : strPartGroup = "25 - Wood Glazing Bead"
                             'b18089 Interlock Receptor "MW030" before Interlock mw12 
-                        Case "MW030" : strPartGroup = "35 - DH Interlock Receptor"
-                        Case "MW012" : strPartGroup = "30 - DH Interlock"
+                        Case "MW030" : strPartGroup = "30 - DH Interlock Receptor"
+                        Case "MW012" : strPartGroup = "35 - DH Interlock"
                         Case "1449" : strPartGroup = "40 - Check Rail Lift"
                             'b9753
                         Case "MW069" 'Active Interlock and Fixed Interlock
