@@ -128,6 +128,8 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                         ' The trailing space is needed because the suffix added below completes
                         ' the value, giving "Painted Applied" or "Painted Loose".
                         CutAccessoriesPartsListInstruction.Value = "Painted "
+                    Else
+                        CutAccessoriesPartsListInstruction.Value = ""
                     End If
 
                     ' An overlap part keeps the bare "Specials" value; no Applied or Loose suffix
