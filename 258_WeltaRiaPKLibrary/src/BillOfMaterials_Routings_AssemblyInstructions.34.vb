@@ -234,19 +234,23 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         End If
 
         If oPart.Description.Contains("Stop Protector") Then
-          oCutAccessoriesPartsListInstruction.Value &= "11 - Interior Stop Protector"
+          oCutAccessoriesPartsListInstruction.Value = "11 - Interior Stop Protector"
         End If
 
         ' Parts 4430 and 4431 enter this block even when the jambs answer is blank. The trailing
-        ' space in "Painted " lets the "Loose" appended below form "Painted Loose".
+        ' space in "Painted " lets the suffix appended below form "Painted Applied" or "Painted Loose".
         If sJambsApplied <> "" Or oPart.ID = "4431" Or oPart.ID = "4430" Then
           If NeedToSpecialOrder Then
             oCutAccessoriesPartsListInstruction.Value = "Specials"
           ElseIf sExtensionJambsFinish <> "Unfinished" And sExtensionJambsFinish <> "" And sExtensionJambsFinish <> "Primed" And oPart.SpecialOrder = False Then
             oCutAccessoriesPartsListInstruction.Value = "Painted "
+          Else
+            oCutAccessoriesPartsListInstruction.Value = ""
           End If
-          ' Specials is never given a "Loose" suffix.
+          ' Specials is never given an "Applied" or "Loose" suffix.
           If Not NeedToSpecialOrder AndAlso sJambsApplied = "Yes" Then
+            oCutAccessoriesPartsListInstruction.Value &= "Applied"
+          ElseIf Not NeedToSpecialOrder Then
             oCutAccessoriesPartsListInstruction.Value &= "Loose"
           End If
           If oPart.Instructions("Part Type") IsNot Nothing AndAlso oPart.Instructions("Part Width (Fractional Inches)") IsNot Nothing Then
