@@ -50,12 +50,12 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 		' same cart.
 		Dim vCartName As String = GetInstructionValueFromAssemblyInstruction("Cart Name", oAssembly)
 		If oAssembly.Name = "Rebar" Then
-			If vCartName Is Nothing = False Or vCartName <> "" Then
+			If vCartName Is Nothing = False AndAlso vCartName <> "" Then
 				Dim oMultilevelBomInstruction As New TormeVex.MultilevelBomInstruction("1286M - Cut Parts Fabbing Parts List", vCartName)
 				oPart.Instructions.Add(oMultilevelBomInstruction)
 			End If
 		Else
-			If vCartName Is Nothing = False Or vCartName <> "" Then
+			If vCartName Is Nothing = False AndAlso vCartName <> "" Then
 				Dim oMultilevelBomInstruction As New TormeVex.MultilevelBomInstruction("1286M - Cut Parts Fabbing Parts List", vCartName)
 				oPart.Instructions.Add(oMultilevelBomInstruction)
 			End If
