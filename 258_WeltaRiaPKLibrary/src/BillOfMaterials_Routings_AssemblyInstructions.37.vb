@@ -138,9 +138,9 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
             ' + 2 = 12.5.
             sngCutLengthRemainder = sngCutLength - (96 * sngQuantplyWood) + 2
             ' At or under 96" the sheet count is forced to 1 and no full sheet is added, so the
-            ' remainder goes negative and the whole length becomes the single cutoff. Example:
+            ' remainder is ignored and the whole length becomes the single cutoff. Example:
             ' width 54 gives 60.5 - 96 + 2 = -33.5, so the cutoff is 60.5.
-            If sngCutLengthRemainder < 0 Then sngCutLengthRemainder = sngCutLength
+            If sngCutLength <= 96 Then sngCutLengthRemainder = sngCutLength
 
 
             oPlywoodPartRemainder = New MultilevelBomPart(strPlywoodPartName, 1)
@@ -208,7 +208,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
             ' There is no 2" added here. Example: width 100 gives a side cutoff of 10.5 against
             ' 12.5 for the top.
             sngCutLengthRemainder = sngCutLength - (96 * sngQuantplyWood)
-            If sngCutLengthRemainder < 0 Then sngCutLengthRemainder = sngCutLength
+            If sngCutLength <= 96 Then sngCutLengthRemainder = sngCutLength
 
 
             oSidePlywoodPartRemainder = New MultilevelBomPart(strPlywoodPartName, 1)
@@ -265,7 +265,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
             End If
 
             sngCutLengthRemainder = sngCutLength - 96 * sngQuantplyWood
-            If sngCutLengthRemainder < 0 Then sngCutLengthRemainder = sngCutLength
+            If sngCutLength <= 96 Then sngCutLengthRemainder = sngCutLength
 
             oLumberPlywoodBaseRemainder = New MultilevelBomPart(strPlywoodPartName, 1)
             oLumberPlywoodBaseRemainder.Description = "1/2" & Chr(34) & " Plywood Base Cutoff"
@@ -308,7 +308,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 
             ' At or under 120" the whole length is the cutoff. Example: width 54 gives 60.5 - 120
             ' + 2 = -57.5, so 60.5.
-            If sngCutLengthRemainder < 0 Then sngCutLengthRemainder = sngCutLength
+            If sngCutLength <= 120 Then sngCutLengthRemainder = sngCutLength
 
 
             oLumberPartBaseRemainder = New MultilevelBomPart(strLumberPartName, 1)
