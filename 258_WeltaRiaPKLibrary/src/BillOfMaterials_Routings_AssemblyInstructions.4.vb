@@ -56,6 +56,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions : Inherits VS
                             Dim instructionvalue As String = oquestion.CurrentStringValue
                             If instructionvalue.Length = 0 Then
                                 instructionvalue = "N/A"
+                                mBomInstruction.Value = instructionvalue
                             End If
                             oAssembly.Instructions.Add(mBomInstruction)
                         End If
@@ -127,6 +128,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions : Inherits VS
                             Dim instructionvalue As String = oquestion.CurrentStringValue
                             If instructionvalue.Length = 0 Then
                                 instructionvalue = "N/A"
+                                mBomInstruction.Value = instructionvalue
                             End If
                             oAssembly.Instructions.Add(mBomInstruction)
                         End If
