@@ -118,7 +118,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 				existExteriorValue = exteriorColor
 				If (ExteriorCoatingColor = "Yes" And ExtCoatColor <> "") Then
 					existExteriorValue += " - " & ExtCoatColor
-				ElseIf (ExteriorCoatingColor = "No" And ExtCoatColor = "") Then
+				ElseIf (ExteriorCoatingColor = "No") Then
 					Dim sashColor As String = GetQuestionCurrentBackEndValue(Common.Windows(0), "Species-Finish-Color", "Exterior Coating Sash Color", True, "")
 					Dim frameColor As String = GetQuestionCurrentBackEndValue(Common.Windows(0), "Species-Finish-Color", "Exterior Coating Frame Color", True, "")
 					Dim pdlColor As String = GetQuestionCurrentBackEndValue(Common.Windows(0), "Species-Finish-Color", "Exterior Coating Divided Lite Bar Color", True, "")
@@ -279,7 +279,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 						If (ScreenApplied = "Yes") Then ScreenExisted += ", Applied"
 						If (ScreenApplied.Contains("No") Or ScreenApplied = "Component Back-Order") Then ScreenExisted += ", Loose"
 
-						ScreenExisted += ", " & ScreenColor
+						If (ScreenColor <> "") Then ScreenExisted += ", " & ScreenColor
 
 						'--9/18/2009 PA-1514 --
 						If (ScreenExisted.Length > 2) Then
@@ -349,14 +349,14 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 					Dim unitHardware As String = GetQuestionCurrentBackEndValue(Common.Windows(0), "Unit", "Hinging", True, "")
 					If (unitHardware = "FA") Then
 						Dim ReverseOpt As New CommonLibrary.MultilevelBomInstruction("QA Reverse Operation", "Slider Reverse Operation")
-						Common.MultiLevelBOM(0).Instructions.Add(ReverseOpt)
+						Common.MultiLevelBOM(i).Instructions.Add(ReverseOpt)
 					End If
 				End If
 
 				If (seriesName = "Forgent" Or seriesName = "Teutonic") Then
 					Dim SashLimiterAnswer As String = GetQuestionCurrentBackEndValue(Common.Windows(0), "Hardware-Accessories", "Sash Limiter", True, "")
 					Dim SashLimiterIns As New CommonLibrary.MultilevelBomInstruction("QA Sash Limiter", SashLimiterAnswer)
-					Common.MultiLevelBOM(0).Instructions.Add(SashLimiterIns)
+					Common.MultiLevelBOM(i).Instructions.Add(SashLimiterIns)
 				End If
 
 			End If
