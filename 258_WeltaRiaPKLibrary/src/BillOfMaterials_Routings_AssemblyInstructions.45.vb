@@ -144,15 +144,16 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                         If sIncludedStation.Length = 0 Then
                                             sIncludedStation = sStation & " " & sTenonOrientation
                                             sIncludedHead = sHead & " " & sTenonOrientation
-                                            ' The first colour entry ends with ", " and later
-                                            ' entries are appended directly after it. For example,
+                                            ' The first colour entry ends with ", " and the second
+                                            ' entry is appended directly after it, with later
+                                            ' entries separated by ", ". For example,
                                             ' "Red" Top then "Blue" Bottom gives "Red Top, Blue
                                             ' Bottom".
                                             sIncludedStationColor = sStationColor & " " & sTenonOrientation & ", "
                                         Else
                                             sIncludedStation &= ", " & sStation & " " & sTenonOrientation
                                             sIncludedHead &= ", " & sHead & " " & sTenonOrientation
-                                            sIncludedStationColor &= sStationColor & " " & sTenonOrientation
+                                            sIncludedStationColor &= If(sIncludedStationColor.EndsWith(", "), "", ", ") & sStationColor & " " & sTenonOrientation
                                         End If
                                         sIncludedPartType = sPartType
                                     Else
@@ -175,7 +176,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                         Else
                                             sIncludedStation &= ", " & sStation & " " & sTenonOrientation
                                             sIncludedHead &= ", " & sHead & " " & sTenonOrientation
-                                            sIncludedStationColor &= sStationColor & " " & sTenonOrientation
+                                            sIncludedStationColor &= If(sIncludedStationColor.EndsWith(", "), "", ", ") & sStationColor & " " & sTenonOrientation
                                         End If
                                         sIncludedPartType = sPartType
                                     Else
@@ -199,7 +200,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                         Else
                                             sIncludedStation &= ", " & sStation & " " & sTenonOrientation
                                             sIncludedHead &= ", " & sHead & " " & sTenonOrientation
-                                            sIncludedStationColor &= sStationColor & " " & sTenonOrientation
+                                            sIncludedStationColor &= If(sIncludedStationColor.EndsWith(", "), "", ", ") & sStationColor & " " & sTenonOrientation
                                         End If
                                         sIncludedPartType = sPartType
                                     Else
@@ -236,7 +237,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                             Else
                                                 sIncludedStation &= ", " & sStation & " " & sTenonOrientation
                                                 sIncludedHead &= ", " & sHead & " " & sTenonOrientation
-                                                sIncludedStationColor &= sStationColor & " " & sTenonOrientation
+                                                sIncludedStationColor &= If(sIncludedStationColor.EndsWith(", "), "", ", ") & sStationColor & " " & sTenonOrientation
                                             End If
                                             sIncludedPartType = sPartType
                                         Else
@@ -265,7 +266,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                         Else
                                             sIncludedStation &= ", " & sStation & " " & sTenonOrientation
                                             sIncludedHead &= ", " & sHead & " " & sTenonOrientation
-                                            sIncludedStationColor &= sStationColor & " " & sTenonOrientation
+                                            sIncludedStationColor &= If(sIncludedStationColor.EndsWith(", "), "", ", ") & sStationColor & " " & sTenonOrientation
                                             sIncludedPartType = sPartType & " " & sTenonOrientation
                                         End If
                                     End If
@@ -285,7 +286,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                         Else
                                             sIncludedStation &= ", " & sStation & " " & sTenonOrientation
                                             sIncludedHead &= ", " & sHead & " " & sTenonOrientation
-                                            sIncludedStationColor &= sStationColor & ", " & sTenonOrientation
+                                            sIncludedStationColor &= If(sIncludedStationColor.EndsWith(", "), "", ", ") & sStationColor & " " & sTenonOrientation
                                             sIncludedPartType = sPartType & " " & sTenonOrientation
                                         End If
                                     End If
@@ -303,7 +304,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                         Else
                                             sIncludedStation &= ", " & sStation & " " & sTenonOrientation
                                             sIncludedHead &= ", " & sHead & " " & sTenonOrientation
-                                            sIncludedStationColor &= sStationColor & " " & sTenonOrientation
+                                            sIncludedStationColor &= If(sIncludedStationColor.EndsWith(", "), "", ", ") & sStationColor & " " & sTenonOrientation
                                         End If
                                         sIncludedPartType = sPartType
                                     Else
@@ -318,7 +319,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                             ' Only their Top rows add to the lists; rows with any other
                             ' orientation are ignored.
                             Case "Meeting Stile Cover - Automation Only", "Ultra Narrow Active Stile - Automation Only", "VLC Norrow Active Stile - Automation Only", "VLC Narrow Active Stile - Automation Only", "Heritage Narrow - Wide Active Stile - Automation Only", "VLC Wide Active Stile - Automation Only", "VLC Narrow Stile Primary Active Lock Stile - Automation Only", "Heritage Wide Primary Active Lock Stile - Automation Only", "VLC Wide Primary Active Lock Stile - Automation Only"
-                                If sTenonOrientation = "Top" And (sPanelAutomation <> "No" Or sPanelAutomation <> "") Then
+                                If sTenonOrientation = "Top" And (sPanelAutomation <> "No" And sPanelAutomation <> "") Then
                                     If sIncludedStation.Length = 0 Then
                                         sIncludedStation = sStation & " " & sTenonOrientation
                                         sIncludedHead = sHead & " " & sTenonOrientation
@@ -326,7 +327,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                     Else
                                         sIncludedStation &= ", " & sStation & " " & sTenonOrientation
                                         sIncludedHead &= ", " & sHead & " " & sTenonOrientation
-                                        sIncludedStationColor &= sStationColor & " " & sTenonOrientation
+                                        sIncludedStationColor &= If(sIncludedStationColor.EndsWith(", "), "", ", ") & sStationColor & " " & sTenonOrientation
                                     End If
                                     sIncludedPartType = sPartType
                                 End If
@@ -343,7 +344,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                     Else
                                         sIncludedStation &= ", " & sStation & " " & sTenonOrientation
                                         sIncludedHead &= ", " & sHead & " " & sTenonOrientation
-                                        sIncludedStationColor &= sStationColor & " " & sTenonOrientation
+                                        sIncludedStationColor &= If(sIncludedStationColor.EndsWith(", "), "", ", ") & sStationColor & " " & sTenonOrientation
                                     End If
                                     sIncludedPartType = sPartType
                                 End If
@@ -360,7 +361,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                             Else
                                                 sIncludedStation &= ", " & sStation & " " & sTenonOrientation
                                                 sIncludedHead &= ", " & sHead & " " & sTenonOrientation
-                                                sIncludedStationColor &= sStationColor & " " & sTenonOrientation
+                                                sIncludedStationColor &= If(sIncludedStationColor.EndsWith(", "), "", ", ") & sStationColor & " " & sTenonOrientation
                                             End If
                                             sIncludedPartType = sPartType
                                         Else
@@ -385,7 +386,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                             Else
                                                 sIncludedStation &= ", " & sStation & " " & sTenonOrientation
                                                 sIncludedHead &= ", " & sHead & " " & sTenonOrientation
-                                                sIncludedStationColor &= sStationColor & " " & sTenonOrientation
+                                                sIncludedStationColor &= If(sIncludedStationColor.EndsWith(", "), "", ", ") & sStationColor & " " & sTenonOrientation
                                             End If
                                             sIncludedPartType = sPartType
                                         Else
@@ -410,7 +411,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                             Else
                                                 sIncludedStation &= ", " & sStation & " " & sTenonOrientation
                                                 sIncludedHead &= ", " & sHead & " " & sTenonOrientation
-                                                sIncludedStationColor &= sStationColor & " " & sTenonOrientation
+                                                sIncludedStationColor &= If(sIncludedStationColor.EndsWith(", "), "", ", ") & sStationColor & " " & sTenonOrientation
                                             End If
                                             sIncludedPartType = sPartType
                                         Else
@@ -433,7 +434,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                             Else
                                                 sIncludedStation &= ", " & sStation & " " & sTenonOrientation
                                                 sIncludedHead &= ", " & sHead & " " & sTenonOrientation
-                                                sIncludedStationColor &= sStationColor & " " & sTenonOrientation
+                                                sIncludedStationColor &= If(sIncludedStationColor.EndsWith(", "), "", ", ") & sStationColor & " " & sTenonOrientation
                                             End If
                                             sIncludedPartType = sPartType
                                         Else
