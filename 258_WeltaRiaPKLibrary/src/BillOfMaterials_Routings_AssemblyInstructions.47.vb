@@ -161,7 +161,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 
                 'Check #2: For aluminum exterior bar, if the Bar Type is not LPN-E, include only "CH Aluminum Bar" (bug #3357).
                 'So temporarily remove all PVC bars.
-                Select Case oPart.Instructions("Profile").Value
+                Select Case GetInstructionValues(oPart.Instructions("Profile"))
                     ' Add_1092W tags these three profiles with the Systematix list. For aluminum
                     ' exterior bars they are kept out of this list unless the series is VistaLuxe
                     ' or the part is a K-Bar.
