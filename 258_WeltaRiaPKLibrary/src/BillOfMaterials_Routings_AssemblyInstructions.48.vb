@@ -323,6 +323,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                 ' The list starts from the value already on the top level, so glass types gathered
                 ' for earlier glass assemblies are kept in the comparison.
                 Dim GlassTypeString As String = GetInstructionValues(oMultilevelBomTopLevel.Instructions("DW_GlassType"))
+                If GlassTypeString <> "" Then GlassTypeString += ", "
                 Dim lstGlassSubunits As WindowList = GetGlassSubAssemblies(oWindow)
                 For Each oGlassSubunit As AWindow In lstGlassSubunits
                     Dim tmpGlassName As String = GetQuestionCurrentBackEndValue(oGlassSubunit, "Glass", "Glass Type", True)
@@ -339,10 +340,10 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                 If oMultilevelBomTopLevel.Instructions("DW_GlassType") Is Nothing Then
                     AddNewAssemblyInstruction(oMultilevelBomTopLevel, "DW_GlassType", GlassTypeString)
                 Else
-                    ' The existing value is extended only when it does not already contain the
-                    ' whole new list.
+                    ' The existing value is replaced by the combined list only when it does not
+                    ' already contain the whole new list.
                     If Not oMultilevelBomTopLevel.Instructions("DW_GlassType").Value.Contains(GlassTypeString) Then
-                        oMultilevelBomTopLevel.Instructions("DW_GlassType").Value += ", " & GlassTypeString
+                        oMultilevelBomTopLevel.Instructions("DW_GlassType").Value = GlassTypeString
                     End If
                 End If
 
