@@ -332,6 +332,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 								For Each oMull As Mull In oMullSMG.Mulls
 									If oMull.MullType = MullTypes.MullPost And Not bShipLoose Then
 										sValue = "Applied"
+										Exit For
 									Else
 										sValue = "Loose"
 									End If
