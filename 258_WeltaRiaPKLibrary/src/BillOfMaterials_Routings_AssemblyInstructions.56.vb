@@ -411,6 +411,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         Dim oPart As CommonLibrary.MultilevelBomPart
         Dim strPartType As String
         Dim strPartTypeSort As String
+        Dim strPartOperation As String
         Dim oChildAssembly As CommonLibrary.MultilevelBom
 
         strBoxSize = GetInstructionValues(oAssembly.Instructions("Box Size"))
@@ -460,6 +461,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                 ' Parts number.
                 If Not oPart.ID = "Bradedor Labor" And Not oPart.ID = "Bradedor Overhead" Then
 
+                    strPartOperation = strFrameOperation
                     strPartType = GetInstructionValues(oPart.Instructions("Part Type"))
 
                     ' Loose-shipped exterior casing parts are skipped before the count, as in
@@ -473,11 +475,9 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                         If oAssembly.Name = "Frame" Then
                             strPartTypeSort = strPartTypeSort & "A-" & oAssembly.Name
                             If strPartType = "Transom Adapter" Then 'let's kick transomadapter to the bottom of the pack
-                                ' From this part on, every later part in this Frame loop gets
-                                ' the "60" operation, because strFrameOperation is not
-                                ' restored. The assembly instruction above already went out
-                                ' with the "10" operation.
-                                strFrameOperation = "60 " & oAssembly.Name & " -  " & strJambDepth
+                                ' Only this part gets the "60" operation. The assembly
+                                ' instruction above already went out with the "10" operation.
+                                strPartOperation = "60 " & oAssembly.Name & " -  " & strJambDepth
                             End If
                         ElseIf oAssembly.Name.Contains("Extension Jamb") Then
                             strPartTypeSort = strPartTypeSort & "B-" & oAssembly.Name
@@ -496,7 +496,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                     AddNewPartInstruction(oPart, "Part Type Sort", strPartTypeSort)
                     AddNewPartInstruction(oPart, "Sort Parts", iCount)
                     iCount += 1
-                    AddNewPartInstruction(oPart, "1176W - Swing Door Transom Assembly", strFrameOperation)
+                    AddNewPartInstruction(oPart, "1176W - Swing Door Transom Assembly", strPartOperation)
                 End If
             Next
         End If
