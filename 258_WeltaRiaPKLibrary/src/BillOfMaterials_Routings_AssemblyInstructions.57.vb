@@ -404,7 +404,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                         If oPart.Description.Contains("Left") Or oPart.Description.Contains("Right") Then
                             sOrientation = "Vertical"
                         End If
-                    ElseIf sPartOrientation.Contains("Side") Then
+                    ElseIf sPartOrientation.Contains("Side") Or sPartOrientation = "Vertical" Then
                         sOrientation = "Vertical"
                     End If
                     Me.AddNewPartInstruction(oPart, "Orientation", sOrientation)
