@@ -313,9 +313,11 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                     ' A single radius head or Double/Single Hung Studio window
                                     ' anywhere in the mull group turns off cutting for the whole
                                     ' group.
-                                    For Each ow As AWindow In oSMG.WIDs
-                                        If CSSharedFunctions.CC_IsRadiusHead(ow) OrElse CSSharedFunctions.CustomString("ReturnWindowProductName", Nothing, ow) = "Double/Single Hung Studio" Then bDoDefaultTruFastSideRoutingForRadiusHead = False
-                                    Next
+                                    If oSMG IsNot Nothing Then
+                                        For Each ow As AWindow In oSMG.WIDs
+                                            If CSSharedFunctions.CC_IsRadiusHead(ow) OrElse CSSharedFunctions.CustomString("ReturnWindowProductName", Nothing, ow) = "Double/Single Hung Studio" Then bDoDefaultTruFastSideRoutingForRadiusHead = False
+                                        Next
+                                    End If
                                     If bDoDefaultTruFastSideRoutingForRadiusHead = True Then bIsPartToBeCut = True
                                 End If
                             ElseIf Not bIsRadiusHead AndAlso Not strWindowProductName = "Double/Single Hung Studio" AndAlso (strPartClass = "Aluminum Extrusion" OrElse (strPartClass = "Wood Part" AndAlso (strPartType.Contains("Jamb") AndAlso Not strPartType.Contains("Extension") OrElse strPartType.Contains("Rail") OrElse strPartType.Contains("Stile") OrElse strPartType = "Corner Base"))) AndAlso Not strPartType = "PDL Bar" Then
@@ -346,7 +348,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                     End If
 
                 ElseIf strPartClass = "Wood Part" Then
-                    If oAssembly.Name.Contains("Extension Jambs") AndAlso IsNumeric(oPart.Instructions("Radius")) AndAlso CDbl(oPart.Instructions("Radius").Value) > 12 Then
+                    If oAssembly.Name.Contains("Extension Jambs") AndAlso IsNumeric(oPart.Instructions("Radius").Value) AndAlso CDbl(oPart.Instructions("Radius").Value) > 12 Then
                         If oPart.Instructions("1246W - Radius Extension Jambs Parts List") Is Nothing Then AddNewPartInstruction(oPart, "1246W - Radius Extension Jambs Parts List", strInstructionValue)
                     ElseIf (strPartType.Contains("Rail") Or strPartType.Contains("Stile") Or strPartType.Contains("Stop") Or strPartType.Contains("Glazing Bead")) AndAlso Not bisInSquareOutUnit Then
                         If oPart.Instructions("1250W - Jet Weld Parts List") Is Nothing Then AddNewPartInstruction(oPart, "1250W - Jet Weld Parts List", strInstructionValue)
