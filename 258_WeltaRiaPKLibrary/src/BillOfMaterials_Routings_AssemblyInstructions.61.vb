@@ -89,6 +89,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 
                     strRoutingInstructionValue = strRoutingInstructionValue + "-" & oPart.Instructions.Item("Profile").Value
                 ElseIf oPart.Instructions.Item("Profile") Is Nothing Then
+                    If oAssembly.Name = "Frame" Then strInstructionValue = "10 Frame - Unit " & strUnitNumber & " Frame Size " & strFrameSize
                     strRoutingInstructionValue += "F"
                 End If
 
