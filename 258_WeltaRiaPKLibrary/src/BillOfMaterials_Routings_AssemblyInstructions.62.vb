@@ -537,7 +537,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 
                                         If oChildPart.Description.Contains("Balance") Then
 
-                                            Dim strInstructionNameSHOW As String = "1298W - Radius Double Hung Sub Assembly Parts List"
+                                            Dim strInstructionNameSHOW As String = "1299W - Radius Double Hung Final Assembly Parts List"
 
                                             If oChildPart.Instructions(strInstructionNameSHOW) Is Nothing Then
 
@@ -582,7 +582,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 
                 If bAddThisPart Then
 
-                    Dim strInstructionNameSHOW As String = "1298W - Radius Double Hung Sub Assembly Parts List"
+                    Dim strInstructionNameSHOW As String = "1299W - Radius Double Hung Final Assembly Parts List"
 
                     If oPart.Instructions(strInstructionNameSHOW) Is Nothing Then
 
@@ -598,7 +598,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 
         'Needs to be a separate loop
         For Each oChildAssembly As MultilevelBom In oAssembly
-            Add_1298W_RadiusDoubleHungSubAssemblyPartsList(oWindow, oChildAssembly)
+            Add_1299W_RadiusDoubleHungFinalAssemblyPartsList(oWindow, oChildAssembly)
         Next
 
     End Sub
