@@ -334,7 +334,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                             ' A filler part with a Profile is relabelled to 75 so it sorts after
                             ' the mull casing.
                             If sPartType = "Mull Filler" Then
-                                sInstructionValue = "75 Mull Filler"
+                                sInstructionSort = "75 Mull Filler"
                             End If
                         ElseIf oPart.Instructions("Profile") Is Nothing Then
                             sPartTypeSort &= "F"
@@ -344,7 +344,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                         AddNewPartInstruction(oPart, "Sort Parts", iPartCounter)
                         iPartCounter += 1
 
-                        AddNewPartInstruction(oPart, "1330W - Casement Extension Jambs And Casings List", sInstructionValue)
+                        AddNewPartInstruction(oPart, "1330W - Casement Extension Jambs And Casings List", sInstructionSort)
                     End If
                 End If
             Next
