@@ -54,12 +54,11 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
             Dim partType As String = GetInstructionValues(oPart.Instructions("Part Type"))
 
             Select Case profile
-                ' Return leaves the whole method, not just this part. Once one of these profiles
-                ' is met, the remaining parts of this assembly and all of its sub-assemblies get
-                ' no instructions.
+                ' Continue For skips only this part. The remaining parts of this assembly and
+                ' all of its sub-assemblies are still processed.
                 Case "B1064", "BU106", "B5200"
                     'skip since these are pocket screws that are sometimes a part of the Casement models in EViews that shouldn't show up in the BOMs and instructions
-                    Return
+                    Continue For
             End Select
 
             Dim partIncludedInDropdown As Boolean = False
