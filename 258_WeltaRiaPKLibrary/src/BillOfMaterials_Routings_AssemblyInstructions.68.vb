@@ -249,7 +249,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 
                 ' Venting labor is added after the multiply at 220, so it is not scaled by the
                 ' panel count.
-                If sVenting > 0 Then 'Checking if the sVenting is actually zero or not
+                If IsNumeric(sVenting) AndAlso sVenting > 0 Then 'Checking if the sVenting is actually zero or not
                     fTotalLabor_Sash = fTotalLabor_Sash + sVenting * 0.209 'Labor for Title 120
                     ' Sash Only units get only the title 120 venting charge, not title 172.
                     If sUnitType <> "Sash Only" Then
@@ -396,9 +396,9 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                 If (bIsThreeWideUnit = True Or bIsFourWideUnit = True) And bIsCustomWidth = False Then fTotalLabor_Frame = fTotalLabor_Frame + 0.1
                 If (bIsThreeWideUnit = True Or bIsFourWideUnit = True) And bIsCustomWidth = True Then fTotalLabor_Frame = fTotalLabor_Frame + 0.167
                 fTotalLabor_Frame = fTotalLabor_Frame + 0.16 'Labor for Title 88 ;
-                ' A frame assembly value containing "SetUp" takes the lighter setup charge
+                ' A frame assembly value containing "Setup" takes the lighter setup charge
                 ' plus title 177 for two- or four-wide units. Any other value takes title 101.
-                If (sFrame_Sash.Contains("SetUp") = True) Then
+                If (sFrame_Sash.Contains("Setup") = True) Then
                     fTotalLabor_Frame = fTotalLabor_Frame + 0.083
                     If bIsTwoWideUnit Or bIsFourWideUnit Then fTotalLabor_Frame = fTotalLabor_Frame + 0.25 'Labor for Title 177
                 Else
