@@ -582,8 +582,8 @@ Partial Class BillOfMaterials_Routings_AssemblyInstructions
             'Post 1 Drop
             If Radius_2Drop > -1 Then
                 Dim Radius_2Drop_Instruction_Fraction As String = GeneralMath.ConvertDecimalToFraction(Radius_2Drop, 1 / 16, GeneralMath.RoundDirection.Nearest) & """"
-                If Radius_2Drop_Instruction_Fraction = "" Then
-                    Radius_2Drop_Instruction_Fraction = "0"
+                If Radius_2Drop_Instruction_Fraction = "" Or Radius_2Drop_Instruction_Fraction = """" Then
+                    Radius_2Drop_Instruction_Fraction = "0"""
                 End If
                 If Radius_2Drop_Instruction_Fraction.StartsWith(" ") Then
                     Radius_2Drop_Instruction_Fraction = Radius_2Drop_Instruction_Fraction.Replace(" ", "")
@@ -595,8 +595,8 @@ Partial Class BillOfMaterials_Routings_AssemblyInstructions
             If Radius_3Drop > -1 Then
                 'Post 2 Drop
                 Dim Radius_3Drop_Instruction_Fraction As String = GeneralMath.ConvertDecimalToFraction(Radius_3Drop, 1 / 16, GeneralMath.RoundDirection.Nearest) & """"
-                If Radius_3Drop_Instruction_Fraction = "" Then
-                    Radius_3Drop_Instruction_Fraction = "0"
+                If Radius_3Drop_Instruction_Fraction = "" Or Radius_3Drop_Instruction_Fraction = """" Then
+                    Radius_3Drop_Instruction_Fraction = "0"""
                 End If
                 If Radius_3Drop_Instruction_Fraction.StartsWith(" ") Then
                     Radius_3Drop_Instruction_Fraction = Radius_3Drop_Instruction_Fraction.Replace(" ", "")
@@ -608,8 +608,8 @@ Partial Class BillOfMaterials_Routings_AssemblyInstructions
             If Radius_4Drop > -1 Then
                 'Post 3 Drop
                 Dim Radius_4Drop_Instruction_Fraction As String = GeneralMath.ConvertDecimalToFraction(Radius_4Drop, 1 / 16, GeneralMath.RoundDirection.Nearest) & """"
-                If Radius_4Drop_Instruction_Fraction = "" Then
-                    Radius_4Drop_Instruction_Fraction = "0"
+                If Radius_4Drop_Instruction_Fraction = "" Or Radius_4Drop_Instruction_Fraction = """" Then
+                    Radius_4Drop_Instruction_Fraction = "0"""
                 End If
                 If Radius_4Drop_Instruction_Fraction.StartsWith(" ") Then
                     Radius_4Drop_Instruction_Fraction = Radius_4Drop_Instruction_Fraction.Replace(" ", "")
@@ -621,8 +621,8 @@ Partial Class BillOfMaterials_Routings_AssemblyInstructions
             If Radius_5Drop > -1 Then
                 'Post 4 Drop
                 Dim Radius_5Drop_Instruction_Fraction As String = GeneralMath.ConvertDecimalToFraction(Radius_5Drop, 1 / 16, GeneralMath.RoundDirection.Nearest) & """"
-                If Radius_5Drop_Instruction_Fraction = "" Then
-                    Radius_5Drop_Instruction_Fraction = "0"
+                If Radius_5Drop_Instruction_Fraction = "" Or Radius_5Drop_Instruction_Fraction = """" Then
+                    Radius_5Drop_Instruction_Fraction = "0"""
                 End If
                 If Radius_5Drop_Instruction_Fraction.StartsWith(" ") Then
                     Radius_5Drop_Instruction_Fraction = Radius_5Drop_Instruction_Fraction.Replace(" ", "")
@@ -634,8 +634,8 @@ Partial Class BillOfMaterials_Routings_AssemblyInstructions
             If Radius_6Drop > -1 Then
                 'Post 5 Drop
                 Dim Radius_6Drop_Instruction_Fraction As String = GeneralMath.ConvertDecimalToFraction(Radius_6Drop, 1 / 16, GeneralMath.RoundDirection.Nearest) & """"
-                If Radius_6Drop_Instruction_Fraction = "" Then
-                    Radius_6Drop_Instruction_Fraction = "0"
+                If Radius_6Drop_Instruction_Fraction = "" Or Radius_6Drop_Instruction_Fraction = """" Then
+                    Radius_6Drop_Instruction_Fraction = "0"""
                 End If
                 If Radius_6Drop_Instruction_Fraction.StartsWith(" ") Then
                     Radius_6Drop_Instruction_Fraction = Radius_6Drop_Instruction_Fraction.Replace(" ", "")
@@ -647,8 +647,8 @@ Partial Class BillOfMaterials_Routings_AssemblyInstructions
             If Radius_7Drop > -1 Then
                 'Post 6 Drop
                 Dim Radius_7Drop_Instruction_Fraction As String = GeneralMath.ConvertDecimalToFraction(Radius_7Drop, 1 / 16, GeneralMath.RoundDirection.Nearest) & """"
-                If Radius_7Drop_Instruction_Fraction = "" Then
-                    Radius_7Drop_Instruction_Fraction = "0"
+                If Radius_7Drop_Instruction_Fraction = "" Or Radius_7Drop_Instruction_Fraction = """" Then
+                    Radius_7Drop_Instruction_Fraction = "0"""
                 End If
                 If Radius_7Drop_Instruction_Fraction.StartsWith(" ") Then
                     Radius_7Drop_Instruction_Fraction = Radius_7Drop_Instruction_Fraction.Replace(" ", "")
@@ -660,8 +660,8 @@ Partial Class BillOfMaterials_Routings_AssemblyInstructions
             If Radius_8Drop > -1 Then
                 'Post 7 Drop
                 Dim Radius_8Drop_Instruction_Fraction As String = GeneralMath.ConvertDecimalToFraction(Radius_8Drop, 1 / 16, GeneralMath.RoundDirection.Nearest) & """"
-                If Radius_8Drop_Instruction_Fraction = "" Then
-                    Radius_8Drop_Instruction_Fraction = "0"
+                If Radius_8Drop_Instruction_Fraction = "" Or Radius_8Drop_Instruction_Fraction = """" Then
+                    Radius_8Drop_Instruction_Fraction = "0"""
                 End If
                 If Radius_8Drop_Instruction_Fraction.StartsWith(" ") Then
                     Radius_8Drop_Instruction_Fraction = Radius_8Drop_Instruction_Fraction.Replace(" ", "")
@@ -673,8 +673,8 @@ Partial Class BillOfMaterials_Routings_AssemblyInstructions
             If Radius_9Drop > -1 Then
                 'Post 8 Drop
                 Dim Radius_9Drop_Instruction_Fraction As String = GeneralMath.ConvertDecimalToFraction(Radius_9Drop, 1 / 16, GeneralMath.RoundDirection.Nearest) & """"
-                If Radius_9Drop_Instruction_Fraction = "" Then
-                    Radius_9Drop_Instruction_Fraction = "0"
+                If Radius_9Drop_Instruction_Fraction = "" Or Radius_9Drop_Instruction_Fraction = """" Then
+                    Radius_9Drop_Instruction_Fraction = "0"""
                 End If
 
                 If Radius_9Drop_Instruction_Fraction.StartsWith(" ") Then
