@@ -178,7 +178,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
             End If
 
             For iBom = 0 To Common.Windows(iWindow).MultiLevelBOM.Count - 1
-                mbWindow = Common.Windows(iWindow).MultiLevelBOM(0)
+                mbWindow = Common.Windows(iWindow).MultiLevelBOM(iBom)
                 rWindow = mbWindow.Routing
                 ' HoursWindow is scratch space, reused for line labor, radius and geometric labor,
                 ' sub-assembly labor and PDL labor.
@@ -279,7 +279,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                     If bIsExternalVendorUnit And Not (IsSlidingDoor Or IsSlidingDoorTransomCombination Or Common.Windows(iWindow).SeriesName = "Teutonic Series") Then
                         StrRoutingDest = GetSpecialOrderUnitRoutingDestination(Common, Common.Windows(iWindow), mbWindow, UnitProductTreeName)
                         Select Case StrRoutingDest
-                            Case "Manawa Csmt Final Asmy"""
+                            Case "Manawa Csmt Final Asmy"
                                 BOM_AddRouteCodes(rWindow, "Manawa Csmt Final Asmy", 14, 0, 0)
                             Case "Manawa Hung Final Asmy"
                                 BOM_AddRouteCodes(rWindow, "Manawa Hung Final Asmy", 16, 0, 0)
@@ -923,7 +923,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                 ElseIf ProductionLine.Contains("Patio Line") And Not strSeriesType = "Forgent Series" Then
                                     BOM_AddRouteCodes(r18, "Manawa Patio Sub Asmy", 45, 0, 0)
                                 ElseIf ProductionLine.Contains("Teutonic") And Not strSeriesType = "Forgent Series" Then
-                                    BOM_AddRouteCodes(r, "Manawa Frame Master", 162, 0, 0)
+                                    BOM_AddRouteCodes(r18, "Manawa Frame Master", 162, 0, 0)
                                 ElseIf ProductionLine.Contains("Specials Line") Then
                                     ' The existence check stops Specials being added a second time
                                     ' when it was already added just above for a special-shaped
@@ -971,7 +971,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                         Hours += 0.16
                     End If
                     If ApplyInteriorCasingAccessoriesAns = "Yes" And InteriorCasingAccessoriesAns <> "None" And InteriorCasingAccessoriesAns <> "Frame Expander" _
-                     And ExteriorCasingAccessoriesAns <> "No Casing" And strInstanceName = "Exterior Casing/Accessories" Then 'Add .12 labor hours per Jamb to the Department BOM Column (Pro-x) Interior Casing/Accessories - Apply Interior Parts Accessory (Revised 6/16/09)
+                     And ExteriorCasingAccessoriesAns <> "No Casing" And strInstanceName = "Interior Casing/Accessories" Then 'Add .12 labor hours per Jamb to the Department BOM Column (Pro-x) Interior Casing/Accessories - Apply Interior Parts Accessory (Revised 6/16/09)
                         Hours += 0.12
                     End If
 
