@@ -58,9 +58,9 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                 End If
             End If
 
-            ' The series is always read from the first unit, so every unit is classed under that
-            ' one series.
-            Select Case Common.Windows(0).SeriesName.ToString
+            ' The series is read from each unit, so every unit is classed under its own
+            ' series.
+            Select Case Common.Windows(tcwin).SeriesName.ToString
 
                 Case "Latitude Series"
 
