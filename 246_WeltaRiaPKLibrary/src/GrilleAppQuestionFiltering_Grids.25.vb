@@ -157,9 +157,6 @@ Partial Public Class GrilleAppQuestionFiltering_Grids
                 ' The recursive call checks each grandchild by exact name and that
                 ' grandchild's own sub-units by substring.
                 AllSubUnits.AddRange(GetSubUnits(SubSubUnit, strName))
-                For Each SSubSubUnit In SubSubUnit.SubUnits
-                    AllSubUnits.AddRange(GetSubUnits(SubSubUnit, strName))
-                Next
             Next
         Next
         Return AllSubUnits

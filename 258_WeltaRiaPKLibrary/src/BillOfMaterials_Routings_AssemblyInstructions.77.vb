@@ -387,9 +387,6 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
             End If
             For Each subSubWindow In subWindow.SubUnits
                 retList.AddRange(GetSubUnits(subSubWindow, strName))
-                For Each subSubSubWindow In subSubWindow.SubUnits
-                    retList.AddRange(GetSubUnits(subSubWindow, strName))
-                Next
             Next
         Next
         Return retList
