@@ -150,7 +150,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
             'add Accessories routing code and instruction to the assembly
             If Not oPart.Instructions("1142W - End Cap Forecast Report") Is Nothing Or (sPartType.StartsWith("Casing Retaining Clip") And sReports <> "Yes") Then
                 Dim sAssemblyList_Delivery As ArrayList = oAssembly.Routing
-                If Not BOM_CheckRouteCodeExist(oAssembly, "Bradedor Accessories") And (GetInstructionValues(oPart.Instructions("Ship Loose")) <> "Yes" Or (sPartType.StartsWith("Casing Retaining Clip") And sReports <= "Yes")) Then
+                If Not BOM_CheckRouteCodeExist(oAssembly, "Bradedor Accessories") And (GetInstructionValues(oPart.Instructions("Ship Loose")) <> "Yes" Or (sPartType.StartsWith("Casing Retaining Clip") And sReports <> "Yes")) Then
                     ' Guarded by the existence check, so the route code and its lead time are
                     ' added once per assembly.
                     CSSharedFunctions.BOM_AddRouteCodes(sAssemblyList_Delivery, "Bradedor Accessories", 71, 0, 0)
