@@ -114,7 +114,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
     ''' <summary>
     ''' Gives frame level and common level parts of VistaLuxe window units a 1334W instruction, then
     ''' adds the core picklist instructions to qualifying glass and frame assemblies. For field
-    ''' service units it only runs when the replacement item is frame only or complete unit.
+    ''' service units it only runs when the replacement item is empty, frame only or complete unit.
     ''' </summary>
     Private Sub Add_1334W_VistaLuxeWindowFrameAssembly( _
        ByVal Common As VSACommon, _
@@ -128,7 +128,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         If CSSharedFunctions.CC_IsFieldService(oWindow) Then
             lsReplacementItem_UnitLevel = CommonConstants.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Replacement Item", True, "")
             'if replacement item is not empty, but also not frame only or complete unit, do not print parts list
-            If (lsReplacementItem_UnitLevel IsNot Nothing Or _
+            If (lsReplacementItem_UnitLevel IsNot Nothing AndAlso _
                 lsReplacementItem_UnitLevel <> "") AndAlso _
                 (lsReplacementItem_UnitLevel <> "Frame Only" And _
                 lsReplacementItem_UnitLevel <> "Complete Unit") Then
@@ -240,7 +240,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 
                         Else
                             'frame size should come from  main assembly
-                            lsBoxSize = GetInstructionValues(oAssembly.Instructions("Box Size"))
+                            lsBoxSize = GetInstructionValues(CSSharedFunctions.BOM_GetParentAssembly_MainAssembly(Common, oAssembly).Instructions("Box Size"))
                             lsProductionLine_Instruction = "10 Frame - Frame Size " & lsBoxSize
 
                         End If
@@ -476,6 +476,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                     AndAlso CInt(oRow.Item("SequenceNumber")) <= 110 AndAlso CInt(oRow.Item("SequenceNumber")) <> 85 AndAlso CInt(oRow.Item("SequenceNumber")) <> 20 _
                     AndAlso oRow.Item("BranchCode").ToString <> "W-NONE" Then
                         'Setup a record little array so we have the depth
+                        lsArray = New Object(1) {}
                         lsArray(0) = oRow.Item("SequenceNumber")
                         ' Each entry is a two-element array: the sequence depth at index 0 and the
                         ' branch code at index 1.
