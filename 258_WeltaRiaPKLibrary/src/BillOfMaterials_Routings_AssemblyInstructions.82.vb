@@ -353,7 +353,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                     sSawProcessCode = "FORDH"
                 Case "Double Hung Direct Set"
                     sSawProcessCode = "FODDS"
-                Case "Sliding Window"
+                Case "Sliding Window", "Triple Sliding Window"
                     sSawProcessCode = "FORDH"
             End Select
             sWelderCode = "W5"
@@ -408,7 +408,11 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                             sWelderProcessCode = "DHF11"
                         End If
                     Case "Double Hung Studio Sash Set"
-                        sWelderProcessCode = "DHF11"
+                        If bForgent2_0 Then
+                            sWelderProcessCode = "DHF21"
+                        Else
+                            sWelderProcessCode = "DHF11"
+                        End If
                     Case "Double Hung Direct Set"
                         If bForgent2_0 Then
                             sWelderProcessCode = "DDR21"
