@@ -218,7 +218,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                             fKeeperLoc2 = 17.14063
                         ElseIf fHeight >= 27.9375 And fHeight < 35.5 Then
                             fKeeperLoc2 = 21.14063
-                        Else
+                        ElseIf fHeight >= 35.5 Then
                             fKeeperLoc2 = 21.14063
                         End If
                     Case "Windquest Series"
