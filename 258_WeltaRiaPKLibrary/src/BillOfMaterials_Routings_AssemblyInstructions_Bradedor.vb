@@ -7,7 +7,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 
     ''' <summary>
     ''' Two passes. The first walks every window and every level of its multi-level BOM. It routes
-    ''' the level-0 frame assembly by the unit's production line and adds labor, overhead and
+    ''' each level's frame assembly by the unit's production line and adds labor, overhead and
     ''' capacity items. It then routes each child by name (Frame, sash or panel, jambliner,
     ''' accessory pack, storm combination, screen, glass) and each glass, PDL bar or grille
     ''' grandchild. The second pass routes each top-level wrapping assembly in Common.MultiLevelBOM
@@ -38,13 +38,13 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         Dim isDirectSetUnitWarehoused As Boolean = False
 
         For i As Integer = 0 To Common.Windows.Count - 1
-            ' For every j, frameAssembly is element 0, so the frame routing, labor, overhead,
-            ' capacity and expensed-part steps below run again on that same assembly once per
-            ' level. j only chooses which level's children are walked at 491.
+            ' For every j, frameAssembly is element j, so the frame routing, labor, overhead,
+            ' capacity and expensed-part steps below run once on each level's own assembly,
+            ' whose children are walked at 491.
             For j As Integer = 0 To Common.Windows(i).MultiLevelBOM.Count - 1
                 Dim frameAssembly As MultilevelBom
                 Dim frameAssemblyRouting As ArrayList
-                frameAssembly = Common.Windows(i).MultiLevelBOM(0)
+                frameAssembly = Common.Windows(i).MultiLevelBOM(j)
                 frameAssemblyRouting = frameAssembly.Routing
                 Dim Series = Common.Windows(i).SeriesName.ToString
 
@@ -148,12 +148,12 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
 
                 Dim ProductCode As String
 
-                ' The model is read from the first window, not window i. ProductCode, every Push
-                ' Out test and isFieldServse are therefore the same for all windows. isFieldServse
+                ' The model is read from window i, so ProductCode, every Push Out test and
+                ' isFieldServse follow each window's own model. isFieldServse
                 ' is True only on an exact model match and is separate from isFieldService at 112,
                 ' which comes from CC_IsFieldService. The two drive different branches and are not
                 ' interchangeable.
-                ProductCode = GetQuestionCurrentBackEndValue(Common.Windows(0), "Unit", "Model", False)
+                ProductCode = GetQuestionCurrentBackEndValue(Common.Windows(i), "Unit", "Model", False)
 
                 isFieldServse = False
 
@@ -1033,7 +1033,9 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                             frameAssemblyRouting.Clear()
                                             BOM_AddRouteCodes(frameAssemblyRouting, "Bradedor Double Hung Loose Sash Master", 203, 0, 0)
                                             Me.AddNewAssemblyInstruction(frameAssembly, "Releasing View", "2120W - Double Hung Loose Sash")
-                                            Me.AddNewAssemblyInstruction(Common.MultiLevelBOM(0), "Releasing View", "2120W - Double Hung Loose Sash")
+                                            If Common.MultiLevelBOM.Count > 0 Then
+                                                Me.AddNewAssemblyInstruction(Common.MultiLevelBOM(0), "Releasing View", "2120W - Double Hung Loose Sash")
+                                            End If
                                         End If
 
                                     Else
@@ -1472,7 +1474,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                                         End If
 
                                         Me.AddNewAssemblyInstruction(SubAssembly, "Releasing View", "2167W - Casement Swing Screen")
-                                        AddAssembyInstructionToAllSubassemblies(SubAssembly, frameAssembly.Instructions("Releasing View"))
+                                        AddAssembyInstructionToAllSubassemblies(SubAssembly, SubAssembly.Instructions("Releasing View"))
                                     End If
                                     BOM_AddRouteCodes(SubAssemblyRouting, "Bradedor Screen", 81, 0, 0)
                                     Me.AddNewAssemblyInstruction(SubAssembly, "Schedule Calendar", "Bradedor Screen")
