@@ -65,11 +65,12 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
                 If oWindow.ParentWindowset.LayoutQuestions("Number of Panels Wide") IsNot Nothing Then Number_Of_Panels = CType(oWindow.ParentWindowset.LayoutQuestions("Number of Panels Wide").CurrentFloatValue, Single)
             End If
 
-            ' Image_Download is declared outside this loop and is never reset. Once one "Frame
-            ' Hardware" child sets it, every later "Frame Hardware" child also gets the same
-            ' 1124M Image instruction, even if it has no Hardware parts.
+            ' Image_Download is declared outside this loop and is cleared for each "Frame
+            ' Hardware" child, so a child only gets a 1124M Image instruction when it has
+            ' Hardware parts of its own.
             For Each oBom As TormeVex.MultilevelBom In oAssembly
                 If oBom.Name = "Frame Hardware" Then
+                    Image_Download = ""
                     For Each oBomPart As TormeVex.MultilevelBomPart In oBom.Parts
                         Dim PartClassString As String = GetInstructionValues(oBomPart.Instructions("Part Class"))
                         If PartClassString IsNot Nothing Then
