@@ -1047,7 +1047,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions : Inherits We
                             ElseIf SubAssy2.Name.Contains("PDL") Then
                                 For Each subassypart As MultilevelBomPart In SubAssy2.Parts
                                     If subassypart.Description.Contains("Bar") And (subassypart.Description.Contains("Horizontal") Or subassypart.Description.Contains("Vertical")) Then
-                                        Add_1272M_PDL_CutPartsList(Common.Windows(Index), SubAssy, subassypart, ProductionLine)
+                                        Add_1272M_PDL_CutPartsList(Common.Windows(Index), SubAssy2, subassypart, ProductionLine)
                                         Add_1286M_CutPartsFabbingPartsList(Common.Windows(Index), SubAssy2, subassypart, ProductionLine) 'CR Vinyl PDL
                                     End If
                                 Next
@@ -1165,16 +1165,13 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions : Inherits We
                                                         Add_1281M_CutAccessoriesPartsListInstruction(Common, MullAssy, AssyPart)
                                                     Else
                                                         Add_1150M_CutPartsList(Common.Windows(0), MullAssy, AssyPart, ParentSequence)
-                                                        ' ProductionLine here is whatever the last window of
-                                                        ' the loop left in it, including a "Loose Screen" or
-                                                        ' "Loose Glass" override. The cut parts list on the
-                                                        ' line above gets the wrapping line in
-                                                        ' ParentSequence instead.
-                                                        Add_1286M_CutPartsFabbingPartsList(Common.Windows(0), MullAssy, AssyPart, ProductionLine) 'CR Vinyl PDL
+                                                        ' Both the cut parts list and the fabbing list get
+                                                        ' the wrapping line in ParentSequence.
+                                                        Add_1286M_CutPartsFabbingPartsList(Common.Windows(0), MullAssy, AssyPart, ParentSequence) 'CR Vinyl PDL
                                                     End If
                                                 Else
                                                     Add_1150M_CutPartsList(Common.Windows(0), MullAssy, AssyPart, ParentSequence)
-                                                    Add_1286M_CutPartsFabbingPartsList(Common.Windows(0), MullAssy, AssyPart, ProductionLine) 'CR Vinyl PDL
+                                                    Add_1286M_CutPartsFabbingPartsList(Common.Windows(0), MullAssy, AssyPart, ParentSequence) 'CR Vinyl PDL
                                                 End If
 
                                             End If
@@ -1303,7 +1300,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions : Inherits We
                                 ElseIf AssyPart.Instructions("Cut Length") IsNot Nothing AndAlso AssyPart.Description.Contains("Expander") Then
                                     If Common.Windows(0).SeriesName = "Forgent Series" Then
                                         'CR44052
-                                        Add_1150M_CutPartsList(Common.Windows(0), AssyWork, AssyPart, ProductionLine)
+                                        Add_1150M_CutPartsList(Common.Windows(0), AssyWork, AssyPart, "Ship Loose")
                                     Else
                                         Add_1026M_CutPartsListInstruction(Common.Windows(0), AssyWork, AssyPart, "Ship Loose")
                                     End If
