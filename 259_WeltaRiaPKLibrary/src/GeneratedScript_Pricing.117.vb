@@ -458,7 +458,7 @@ Partial Public Class GeneratedScript_Pricing
 						oWinInfo.CFNotSet_IsLooseFrame = False
 					End If
 					' There is no Not here: the fallback requires a loose frame.
-					bCondition = Not oWinInfo.CF_IsLooseFrame
+					bCondition = oWinInfo.CF_IsLooseFrame
 				End If
 				If bCondition Then
 					If oWinInfo.CFNotSet_IsLooseGlass Then
