@@ -520,7 +520,7 @@ Partial Public Class GeneratedScript_Pricing
                     TempWin.CF_IsAllStat = CustomCondition("IsAllStat", New CustomPricingConditionParam(TempPMC, m_iPriceBookID))
                     TempWin.CFNotSet_IsAllStat = False
                 End If
-                bCondition = Not TempWin.CF_IsAllStat
+                bCondition = TempWin.iSeriesID = 28 AndAlso Not TempWin.CF_IsAllStat
                 If bCondition Then
                     If TempWin.CFNotSet_IsInswingFrenchCasement Then
                         TempWin.CF_IsInswingFrenchCasement = CustomCondition("IsInswingFrenchCasement", New CustomPricingConditionParam(TempPMC, m_iPriceBookID))
