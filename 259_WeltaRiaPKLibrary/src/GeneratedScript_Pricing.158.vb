@@ -504,8 +504,8 @@ Partial Public Class GeneratedScript_Pricing
             If Not bSkipBlock Then
                 bSkipBlock = oWinInfo.DV75_SashSplitAnswer <> "Even" AndAlso IsVisible(oWinInfo.D75_SashSplit)
                 bSkipBlock = bSkipBlock AndAlso oWinInfo.QV35_Unit_ModelAnswer <> "Magnum" AndAlso IsVisible(oWinInfo.Q35_Unit_Model)
-                bSkipBlock = bSkipBlock AndAlso oWinInfo.QV35_Unit_ModelAnswer = "Majesta" AndAlso IsVisible(oWinInfo.Q35_Unit_Model)
-                bSkipBlock = bSkipBlock AndAlso oWinInfo.QV35_Unit_ModelAnswer = "Old World Classic" AndAlso IsVisible(oWinInfo.Q35_Unit_Model)
+                bSkipBlock = bSkipBlock AndAlso oWinInfo.QV35_Unit_ModelAnswer <> "Majesta" AndAlso IsVisible(oWinInfo.Q35_Unit_Model)
+                bSkipBlock = bSkipBlock AndAlso oWinInfo.QV35_Unit_ModelAnswer <> "Old World Classic" AndAlso IsVisible(oWinInfo.Q35_Unit_Model)
                 bSkipBlock = bSkipBlock AndAlso oWinInfo.QV67_HardwareAccessories_ScreenAnswer = "Full Screen" AndAlso IsVisible(oWinInfo.Q67_HardwareAccessories_Screen)
                 If bSkipBlock Then
                     If oWinInfo.CFNotSet_IsSHGroup Then
@@ -551,8 +551,8 @@ Partial Public Class GeneratedScript_Pricing
             If Not bSkipBlock Then
                 bSkipBlock = oWinInfo.DV75_SashSplitAnswer <> "Even" AndAlso IsVisible(oWinInfo.D75_SashSplit)
                 bSkipBlock = bSkipBlock AndAlso oWinInfo.QV35_Unit_ModelAnswer <> "Magnum" AndAlso IsVisible(oWinInfo.Q35_Unit_Model)
-                bSkipBlock = bSkipBlock AndAlso oWinInfo.QV35_Unit_ModelAnswer = "Majesta" AndAlso IsVisible(oWinInfo.Q35_Unit_Model)
-                bSkipBlock = bSkipBlock AndAlso oWinInfo.QV35_Unit_ModelAnswer = "Old World Classic" AndAlso IsVisible(oWinInfo.Q35_Unit_Model)
+                bSkipBlock = bSkipBlock AndAlso oWinInfo.QV35_Unit_ModelAnswer <> "Majesta" AndAlso IsVisible(oWinInfo.Q35_Unit_Model)
+                bSkipBlock = bSkipBlock AndAlso oWinInfo.QV35_Unit_ModelAnswer <> "Old World Classic" AndAlso IsVisible(oWinInfo.Q35_Unit_Model)
                 bSkipBlock = bSkipBlock AndAlso oWinInfo.QV67_HardwareAccessories_ScreenAnswer = "Half Screen" AndAlso IsVisible(oWinInfo.Q67_HardwareAccessories_Screen)
                 If bSkipBlock Then
                     If oWinInfo.CFNotSet_IsCustomHeightUnit Then
