@@ -83,9 +83,16 @@ Partial Public Class GeneratedScript_Pricing
             'Start Condition Block
             bCompute = (oWinInfo.QV112_HardwareAccessories_DoorHardwareAnswer = "Multi-Point Prep") _
                 AndAlso (IsVisible(oWinInfo.Q112_HardwareAccessories_DoorHardware) = True)
-            ' The Multi-Point Prep answer is screened only by the sill-only, loose-sash,
-            ' sliding-door, three-wide and vinyl checks. Every other answer below also requires
-            ' IsComponentPartsHardware to be False.
+            ' The Multi-Point Prep answer is screened by the component-parts hardware, sill-only,
+            ' loose-sash, sliding-door, three-wide and vinyl checks, like every other answer
+            ' below.
+            If bCompute = True Then
+                If oWinInfo.CFNotSet_IsComponentPartsHardware = True Then
+                    oWinInfo.CF_IsComponentPartsHardware = CustomCondition("IsComponentPartsHardware", New CustomPricingConditionParam(oPriceMod, m_iPriceBookID))
+                    oWinInfo.CFNotSet_IsComponentPartsHardware = False
+                End If
+                bCompute = (oWinInfo.CF_IsComponentPartsHardware = False)
+            End If
             If bCompute = True Then
                 ' Each custom condition is worked out at most once per unit. The CFNotSet flag
                 ' marks a value not yet computed. Once CustomCondition runs, its result stays on

@@ -68,6 +68,13 @@ Partial Public Class GeneratedScript_Pricing
             'Unit Price for Applicable Product Selected
             'Condition A
             PriceMod1742_ConditionMet = (wInfo.QV112_HardwareAccessories_DoorHardwareAnswer = "Multi-Point Prep" AndAlso IsVisible(wInfo.Q112_HardwareAccessories_DoorHardware))
+            If PriceMod1742_ConditionMet Then
+                If wInfo.CFNotSet_IsComponentPartsHardware Then
+                    wInfo.CF_IsComponentPartsHardware = CustomCondition("IsComponentPartsHardware", New CustomPricingConditionParam(pm, m_iPriceBookID))
+                    wInfo.CFNotSet_IsComponentPartsHardware = False
+                End If
+                PriceMod1742_ConditionMet = Not (wInfo.CF_IsComponentPartsHardware)
+            End If
             'Condition B
             If PriceMod1742_ConditionMet Then
                 ' Reached only when the answer is "Multi-Point Prep" and its question passes
@@ -125,8 +132,8 @@ Partial Public Class GeneratedScript_Pricing
                 End If
                 ' Last test of the first chain. A unit with a visible "Multi-Point Prep" answer
                 ' that passes the sill-only and loose-sash exclusions and the sliding-door,
-                ' three-wide and vinyl tests is priced. This chain has no IsComponentPartsHardware
-                ' test, unlike every chain after it.
+                ' three-wide and vinyl tests is priced. Like every chain after it, this chain
+                ' also excludes IsComponentPartsHardware.
                 PriceMod1742_ConditionMet = Not (wInfo.CF_IsVinyl)
             End If
             ' Tried only when the first chain failed. The answer cannot equal two different texts,
@@ -138,9 +145,8 @@ Partial Public Class GeneratedScript_Pricing
                 PriceMod1742_ConditionMet = (wInfo.iSeriesID <> 29 AndAlso wInfo.QV112_HardwareAccessories_DoorHardwareAnswer = "No Lock - No Prep" AndAlso IsVisible(wInfo.Q112_HardwareAccessories_DoorHardware))
                 'Condition B
                 If PriceMod1742_ConditionMet Then
-                    ' From here on every chain also excludes units where IsComponentPartsHardware
-                    ' holds. The first window that reaches this test fills the cache for all later
-                    ' chains.
+                    ' As in the first chain, every chain excludes units where
+                    ' IsComponentPartsHardware holds.
                     If wInfo.CFNotSet_IsComponentPartsHardware Then
                         wInfo.CF_IsComponentPartsHardware = CustomCondition("IsComponentPartsHardware", New CustomPricingConditionParam(pm, m_iPriceBookID))
                         wInfo.CFNotSet_IsComponentPartsHardware = False
