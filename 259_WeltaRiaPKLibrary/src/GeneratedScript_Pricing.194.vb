@@ -410,10 +410,10 @@ Partial Public Class GeneratedScript_Pricing
                     bApplyRule = Not oWInfo.CF_KVWPocketReplacement
                 End If
             End If
-            ' Fourth alternative: a rectangle with visible "No Glass" that is also a standard
+            ' Fourth alternative: any shape with visible "No Glass", provided it is a standard
             ' round top.
             If Not bApplyRule Then
-                bApplyRule = (oWInfo.iShape = WindowTypes.Rectangle AndAlso oWInfo.iSeriesID = 32 AndAlso oWInfo.QV17_Unit_NominalSizeAnswer <> "Oversized")
+                bApplyRule = (oWInfo.iSeriesID = 32 AndAlso oWInfo.QV17_Unit_NominalSizeAnswer <> "Oversized")
                 bApplyRule = (bApplyRule AndAlso oWInfo.QV23_Glass_GlassAnswer = "No Glass" AndAlso IsVisible(oWInfo.Q23_Glass_Glass))
                 If bApplyRule Then
                     If oWInfo.CFNotSet_IsDoubleHungTransom Then
