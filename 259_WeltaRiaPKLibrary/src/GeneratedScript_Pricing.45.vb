@@ -418,11 +418,14 @@ Partial Public Class GeneratedScript_Pricing
             ' The last branch checks not all-stat, French inswing, not special radius and
             ' oversized.
             If Not (bInvokeCS) Then
-                If win.CFNotSet_IsAllStat Then
-                    win.CF_IsAllStat = CustomCondition("IsAllStat", New CustomPricingConditionParam(pm, m_iPriceBookID))
-                    win.CFNotSet_IsAllStat = False
+                bInvokeCS = (win.iSeriesID = 28)
+                If bInvokeCS Then
+                    If win.CFNotSet_IsAllStat Then
+                        win.CF_IsAllStat = CustomCondition("IsAllStat", New CustomPricingConditionParam(pm, m_iPriceBookID))
+                        win.CFNotSet_IsAllStat = False
+                    End If
+                    bInvokeCS = Not (win.CF_IsAllStat)
                 End If
-                bInvokeCS = Not (win.CF_IsAllStat)
                 If bInvokeCS Then
                     If win.CFNotSet_IsInswingFrenchCasement Then
                         win.CF_IsInswingFrenchCasement = CustomCondition("IsInswingFrenchCasement", New CustomPricingConditionParam(pm, m_iPriceBookID))
