@@ -533,8 +533,8 @@ Partial Public Class GeneratedScript_Pricing
             ' IsCustomSizeUnit and IsDHGroup. The Full Screen answer is still required.
             If Not bApplyCharge Then
                 bApplyCharge = winfo.DV75_SashSplitAnswer <> "Even" AndAlso IsVisible(winfo.D75_SashSplit) AndAlso winfo.QV35_Unit_ModelAnswer <> "Magnum" AndAlso IsVisible(winfo.Q35_Unit_Model)
-                bApplyCharge = bApplyCharge AndAlso (winfo.DV75_SashSplitAnswer <> "Even" AndAlso IsVisible(winfo.D75_SashSplit) AndAlso winfo.QV35_Unit_ModelAnswer = "Majesta" AndAlso IsVisible(winfo.Q35_Unit_Model))
-                bApplyCharge = bApplyCharge AndAlso (winfo.DV75_SashSplitAnswer <> "Even" AndAlso IsVisible(winfo.D75_SashSplit) AndAlso winfo.QV35_Unit_ModelAnswer = "Old World Classic" AndAlso IsVisible(winfo.Q35_Unit_Model))
+                bApplyCharge = bApplyCharge AndAlso (winfo.DV75_SashSplitAnswer <> "Even" AndAlso IsVisible(winfo.D75_SashSplit) AndAlso winfo.QV35_Unit_ModelAnswer <> "Majesta" AndAlso IsVisible(winfo.Q35_Unit_Model))
+                bApplyCharge = bApplyCharge AndAlso (winfo.DV75_SashSplitAnswer <> "Even" AndAlso IsVisible(winfo.D75_SashSplit) AndAlso winfo.QV35_Unit_ModelAnswer <> "Old World Classic" AndAlso IsVisible(winfo.Q35_Unit_Model))
                 bApplyCharge = bApplyCharge AndAlso (winfo.QV67_HardwareAccessories_ScreenAnswer = "Full Screen" AndAlso IsVisible(winfo.Q67_HardwareAccessories_Screen))
                 If bApplyCharge Then
                     If winfo.CFNotSet_IsSHGroup Then
@@ -585,8 +585,8 @@ Partial Public Class GeneratedScript_Pricing
             ' This is the fallback half screen path, using IsCustomHeightUnit and IsSHGroup.
             If Not bApplyCharge Then
                 bApplyCharge = winfo.DV75_SashSplitAnswer <> "Even" AndAlso IsVisible(winfo.D75_SashSplit) AndAlso winfo.QV35_Unit_ModelAnswer <> "Magnum" AndAlso IsVisible(winfo.Q35_Unit_Model)
-                bApplyCharge = bApplyCharge AndAlso (winfo.DV75_SashSplitAnswer <> "Even" AndAlso IsVisible(winfo.D75_SashSplit) AndAlso winfo.QV35_Unit_ModelAnswer = "Majesta" AndAlso IsVisible(winfo.Q35_Unit_Model))
-                bApplyCharge = bApplyCharge AndAlso (winfo.DV75_SashSplitAnswer <> "Even" AndAlso IsVisible(winfo.D75_SashSplit) AndAlso winfo.QV35_Unit_ModelAnswer = "Old World Classic" AndAlso IsVisible(winfo.Q35_Unit_Model))
+                bApplyCharge = bApplyCharge AndAlso (winfo.DV75_SashSplitAnswer <> "Even" AndAlso IsVisible(winfo.D75_SashSplit) AndAlso winfo.QV35_Unit_ModelAnswer <> "Majesta" AndAlso IsVisible(winfo.Q35_Unit_Model))
+                bApplyCharge = bApplyCharge AndAlso (winfo.DV75_SashSplitAnswer <> "Even" AndAlso IsVisible(winfo.D75_SashSplit) AndAlso winfo.QV35_Unit_ModelAnswer <> "Old World Classic" AndAlso IsVisible(winfo.Q35_Unit_Model))
                 bApplyCharge = bApplyCharge AndAlso (winfo.QV67_HardwareAccessories_ScreenAnswer = "Half Screen" AndAlso IsVisible(winfo.Q67_HardwareAccessories_Screen))
                 If bApplyCharge Then
                     If winfo.CFNotSet_IsCustomHeightUnit Then
