@@ -88,8 +88,7 @@ Partial Public Class GeneratedScript_Pricing
                             currWin.CF_IsStandardVinylSegHead = CustomCondition("IsStandardVinylSegHead", New CustomPricingConditionParam(currMod, m_iPriceBookID))
                             currWin.CFNotSet_IsStandardVinylSegHead = False
                         End If
-                        ' Only this first casement case excludes IsStandardVinylSegHead; the Push
-                        ' Out casement case further down does not check it.
+                        ' The Push Out casement case further down excludes it too.
                         conditionTrue = Not currWin.CF_IsStandardVinylSegHead
                          If conditionTrue Then
 
@@ -819,9 +818,16 @@ Partial Public Class GeneratedScript_Pricing
                             currWin.CF_IsSpecialGeoStat = CustomCondition("IsSpecialGeoStat", New CustomPricingConditionParam(currMod, m_iPriceBookID))
                             currWin.CFNotSet_IsSpecialGeoStat = False
                         End If
-                        ' The Push Out casement excludes IsSpecialGeoStat but, unlike the first
-                        ' casement case, does not check IsStandardVinylSegHead.
+                        ' The Push Out casement excludes IsSpecialGeoStat and, like the first
+                        ' casement case, IsStandardVinylSegHead.
                         conditionTrue = Not currWin.CF_IsSpecialGeoStat
+                        If conditionTrue Then
+                            If currWin.CFNotSet_IsStandardVinylSegHead Then
+                                currWin.CF_IsStandardVinylSegHead = CustomCondition("IsStandardVinylSegHead", New CustomPricingConditionParam(currMod, m_iPriceBookID))
+                                currWin.CFNotSet_IsStandardVinylSegHead = False
+                            End If
+                            conditionTrue = Not currWin.CF_IsStandardVinylSegHead
+                        End If
                          If conditionTrue Then
 
                             'subUnitIncludedFrame

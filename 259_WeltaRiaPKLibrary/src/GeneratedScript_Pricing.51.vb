@@ -615,6 +615,13 @@ Partial Public Class GeneratedScript_Pricing
                     bCF = Not oWin.CF_IsSpecialGeoStat
                 End If
                 If bCF Then
+                    If oWin.CFNotSet_IsStandardVinylSegHead Then
+                        oWin.CF_IsStandardVinylSegHead = CustomCondition("IsStandardVinylSegHead", New CustomPricingConditionParam(oPriceModContainer, m_iPriceBookID))
+                        oWin.CFNotSet_IsStandardVinylSegHead = False
+                    End If
+                    bCF = Not oWin.CF_IsStandardVinylSegHead
+                End If
+                If bCF Then
                     If oWin.CFNotSet_IsSubUnitIncludedFrame Then
                         oWin.CF_IsSubUnitIncludedFrame = CustomCondition("IsSubUnitIncludedFrame", New CustomPricingConditionParam(oPriceModContainer, m_iPriceBookID))
                         oWin.CFNotSet_IsSubUnitIncludedFrame = False
