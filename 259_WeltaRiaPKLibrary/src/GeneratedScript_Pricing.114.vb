@@ -340,10 +340,9 @@ Partial Public Class GeneratedScript_Pricing
                 boolElseCondition = oWinInfo.CF_IsStandardRoundTop
             End If
             If Not boolElseCondition Then
-                ' Unlike the 4-0 set above, this alternative tests the nominal size alone and does
-                ' not test the series ID. It is reached whenever the first set fails for any
-                ' reason.
-                boolElseCondition = oWinInfo.QV17_Unit_NominalSizeAnswer = "5-0x17 1/2"""
+                ' Like the 4-0 set above, this alternative tests the series ID and the nominal
+                ' size. It is reached whenever the first set fails for any reason.
+                boolElseCondition = oWinInfo.iSeriesID = 32 AndAlso oWinInfo.QV17_Unit_NominalSizeAnswer = "5-0x17 1/2"""
                 If boolElseCondition Then
                     If oWinInfo.CFNotSet_IsCasementAwningTransom Then
                         oWinInfo.CF_IsCasementAwningTransom = CustomCondition("IsCasementAwningTransom", New CustomPricingConditionParam(oElementContainer, m_iPriceBookID))
@@ -374,9 +373,9 @@ Partial Public Class GeneratedScript_Pricing
                 End If
             End If
             If Not boolElseCondition Then
-                ' A third alternative, again keyed on size alone. It is reached only when neither
-                ' the 4-0 set nor the 5-0 set held.
-                boolElseCondition = oWinInfo.QV17_Unit_NominalSizeAnswer = "6-0x17 1/2"""
+                ' A third alternative, again keyed on series and size. It is reached only when
+                ' neither the 4-0 set nor the 5-0 set held.
+                boolElseCondition = oWinInfo.iSeriesID = 32 AndAlso oWinInfo.QV17_Unit_NominalSizeAnswer = "6-0x17 1/2"""
                 If boolElseCondition Then
                     If oWinInfo.CFNotSet_IsCasementAwningTransom Then
                         oWinInfo.CF_IsCasementAwningTransom = CustomCondition("IsCasementAwningTransom", New CustomPricingConditionParam(oElementContainer, m_iPriceBookID))

@@ -565,7 +565,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' branch failed. Its literal also ends in an escaped inch mark. The conditions
                 ' below were cached by the first branch whenever it got that far, so they are read
                 ' back rather than re-evaluated.
-                bCalcPriceMod = windowInfo.QV17_Unit_NominalSizeAnswer = "5-0x17 1/2"""
+                bCalcPriceMod = windowInfo.iSeriesID = 32 AndAlso windowInfo.QV17_Unit_NominalSizeAnswer = "5-0x17 1/2"""
                 '<PK_Translation original_function="CustomCondition("IsCasementAwningTransom")">
                 If (bCalcPriceMod) Then
                     If (windowInfo.CFNotSet_IsCasementAwningTransom) Then
@@ -615,7 +615,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' This is the third size alternative, tried only when both earlier size branches
                 ' failed. It uses the same four conditions, matched against the 6-0 size text with
                 ' its trailing inch mark.
-                bCalcPriceMod = windowInfo.QV17_Unit_NominalSizeAnswer = "6-0x17 1/2"""
+                bCalcPriceMod = windowInfo.iSeriesID = 32 AndAlso windowInfo.QV17_Unit_NominalSizeAnswer = "6-0x17 1/2"""
                 '<PK_Translation original_function="CustomCondition("IsCasementAwningTransom")">
                 If (bCalcPriceMod) Then
                     If (windowInfo.CFNotSet_IsCasementAwningTransom) Then
