@@ -429,7 +429,7 @@ Partial Public Class GeneratedScript_Pricing
                 End If
             End If
             If Not (blnConditionSatisfied) Then
-                blnConditionSatisfied = (curWinInfo.iShape = WindowTypes.Rectangle AndAlso curWinInfo.iSeriesID = 32 AndAlso curWinInfo.QV17_Unit_NominalSizeAnswer <> "Oversized")
+                blnConditionSatisfied = (curWinInfo.iSeriesID = 32 AndAlso curWinInfo.QV17_Unit_NominalSizeAnswer <> "Oversized")
                 blnConditionSatisfied = blnConditionSatisfied AndAlso curWinInfo.QV23_Glass_GlassAnswer = "No Glass" AndAlso IsVisible(curWinInfo.Q23_Glass_Glass)
                 If blnConditionSatisfied Then
                     If curWinInfo.CFNotSet_IsDoubleHungTransom Then
