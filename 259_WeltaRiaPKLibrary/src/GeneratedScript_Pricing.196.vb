@@ -58,7 +58,7 @@ Partial Public Class GeneratedScript_Pricing
             '1) IsSeries(Windquest-SP 37)
             '2) SizeOversized(Never)
             '3) Glass = Insulated
-            '4) IsImpact()
+            '4) IsImpact(Never)
             '5) IsLooseSash()
             '6) IsSlidingDoor()
             '7) KVWPocketReplacement(Never)
@@ -117,9 +117,9 @@ Partial Public Class GeneratedScript_Pricing
                         winInfo.CFNotSet_IsImpact = False
                     End If
 
-                    ' Unlike the first set, this set requires the unit to be impact. Because
+                    ' Like the first set, this set requires the unit to be non-impact. Because
                     ' IsImpact is cached, both sets judge the same value.
-                    apply = winInfo.CF_IsImpact
+                    apply = Not winInfo.CF_IsImpact
                 Else
                     apply = False
                 End If

@@ -102,7 +102,7 @@ Partial Public Class GeneratedScript_Pricing
             End If
 
             ' Runs only when the first rule set failed, and rebuilds the flag from scratch. This
-            ' set needs visible Insulated glass, impact, loose sash, sliding door and no
+            ' set needs visible Insulated glass, non-impact, loose sash, sliding door and no
             ' KVWPocketReplacement. Conditions cached by the first set are reused here without
             ' being recomputed.
             If Not (evaluateGeneratedIf) Then
@@ -115,7 +115,7 @@ Partial Public Class GeneratedScript_Pricing
                         current_Window.CF_IsImpact = CustomCondition("IsImpact", New CustomPricingConditionParam(pmContainer, m_iPriceBookID))
                         current_Window.CFNotSet_IsImpact = False
                     End If
-                    evaluateGeneratedIf = (current_Window.CF_IsImpact)
+                    evaluateGeneratedIf = Not (current_Window.CF_IsImpact)
                 End If
                 If (evaluateGeneratedIf) Then
                     If (current_Window.CFNotSet_IsLooseSash) Then
