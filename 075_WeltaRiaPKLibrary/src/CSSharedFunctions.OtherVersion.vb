@@ -2140,10 +2140,10 @@ Partial Public Class CSSharedFunctions
             Dim strPostData As String = ""
 
             If Not String.IsNullOrEmpty(oCustomWebAPISettings.UserID) Then
-                strPostData += "&username=" + oCustomWebAPISettings.UserID
+                strPostData += "&username=" + Uri.EscapeDataString(oCustomWebAPISettings.UserID)
             End If
             If Not String.IsNullOrEmpty(oCustomWebAPISettings.Password) Then
-                strPostData += "&password=" + oCustomWebAPISettings.Password
+                strPostData += "&password=" + Uri.EscapeDataString(oCustomWebAPISettings.Password)
             End If
             If Not String.IsNullOrEmpty(oCustomWebAPISettings.GrantType) Then
                 strPostData += "&grant_type=" + oCustomWebAPISettings.GrantType
@@ -2157,9 +2157,13 @@ Partial Public Class CSSharedFunctions
             TokenRequest.Method = "POST"
             TokenRequest.ContentLength = byteArray.Length
             TokenRequest.ContentType = "application/x-www-form-urlencoded"
-            Dim requestStream As Stream = TokenRequest.GetRequestStream()
-            requestStream.Write(byteArray, 0, byteArray.Length)
-            requestStream.Close()
+            Try
+                Using requestStream As Stream = TokenRequest.GetRequestStream()
+                    requestStream.Write(byteArray, 0, byteArray.Length)
+                End Using
+            Catch ex As Exception
+                Return Nothing
+            End Try
             Dim response As WebResponse = Nothing
             Try ' Get the response.
                 response = TokenRequest.GetResponse()
@@ -2254,11 +2258,16 @@ Partial Public Class CSSharedFunctions
         ' throws in GetResponse, so that case has already returned Nothing above.
         If strResponse.Contains("Authorization has been denied for this request.") Then
             token = API_Base_GetCustomWebAPIOAuthToken(oLibrary, oCustomWebAPISettings, False)
-            If String.IsNullOrEmpty(token) Then
+            request = WebRequest.Create(controllerUri)
+            If Not String.IsNullOrEmpty(token) Then
                 request.Headers("Authorization") = "Bearer " + token
             End If
+            request.Accept = "application/json"
+            request.Method = requestMethod
             If requestMethod = "POST" Or requestMethod = "PUT" Then
                 Try
+                    request.ContentType = "application/json"
+                    request.ContentLength = bytesToWrite.Length
                     newStream = CType(request.GetRequestStream(), Stream)
                     newStream.Write(bytesToWrite, 0, bytesToWrite.Length)
                 Catch ex As Exception
@@ -2339,7 +2348,7 @@ Partial Public Class CSSharedFunctions
             ElseIf oJSON.GetType Is GetType(Object()) Then
                 Dim objXP As Object
                 For Each objXP In oJSON
-                    If objXP.GetType Is GetType(Dictionary(Of String, Object)) OrElse objXP.GetType Is GetType(Object()) Then
+                    If objXP IsNot Nothing AndAlso (objXP.GetType Is GetType(Dictionary(Of String, Object)) OrElse objXP.GetType Is GetType(Object())) Then
                         Dim objValue As Object = JSON_GetFirstValueByKey(strKey, objXP)
                         If objValue IsNot Nothing Then
                             Return objValue

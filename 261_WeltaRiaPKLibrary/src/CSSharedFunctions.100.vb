@@ -74,7 +74,7 @@ Partial Public Class CSSharedFunctions
             Dim SortColumns As String() = New String() {"Profile", "Splice Direction", "Offset"}
             ' This is an exact match in DataView expression syntax, not LIKE, so wildcards in
             ' Profile match nothing here.
-            Dim sDataViewFilter As String = $"[Profile] = '{Profile}'"
+            Dim sDataViewFilter As String = $"[Profile] = '{If(Profile, "").Replace("'", "''")}'"
             Dim sDataViewSort As String = ""
             Dim dvTemp As New DataView(DataTable_Results, sDataViewFilter, sDataViewSort, DataViewRowState.CurrentRows)
             Return dvTemp.ToTable("Results", False, SortColumns)
@@ -270,10 +270,10 @@ Partial Public Class CSSharedFunctions
             ' Each field is added only when it has a value, always in the order username,
             ' password, grant_type, system_key.
             If Not String.IsNullOrEmpty(oCustomWebAPISettings.UserID) Then
-                strPostdata &= "&username=" & oCustomWebAPISettings.UserID
+                strPostdata &= "&username=" & Uri.EscapeDataString(oCustomWebAPISettings.UserID)
             End If
             If Not String.IsNullOrEmpty(oCustomWebAPISettings.Password) Then
-                strPostdata &= "&password=" & oCustomWebAPISettings.Password
+                strPostdata &= "&password=" & Uri.EscapeDataString(oCustomWebAPISettings.Password)
             End If
             If Not String.IsNullOrEmpty(oCustomWebAPISettings.GrantType) Then
                 strPostdata &= "&grant_type=" & oCustomWebAPISettings.GrantType
@@ -289,9 +289,13 @@ Partial Public Class CSSharedFunctions
             oWebRequest.Method = "POST"
             oWebRequest.ContentLength = stringPayload.Length
             oWebRequest.ContentType = "application/x-www-form-urlencoded"
-            Dim requestWriter As IO.Stream = oWebRequest.GetRequestStream()
-            requestWriter.Write(stringPayload, 0, stringPayload.Length)
-            requestWriter.Close()
+            Try
+                Using requestWriter As IO.Stream = oWebRequest.GetRequestStream()
+                    requestWriter.Write(stringPayload, 0, stringPayload.Length)
+                End Using
+            Catch ex As Exception
+                Return Nothing
+            End Try
 
             Dim webResponse As System.Net.WebResponse = Nothing
             Try
@@ -416,11 +420,16 @@ Partial Public Class CSSharedFunctions
             ' Passing False skips the token cache and forces a new token request, and the new
             ' token then overwrites the cached one.
             strAPIToken = API_Base_GetCustomWebAPIOAuthToken(oLibrary, oCustomWebAPISettings, False)
-            If String.IsNullOrEmpty(strAPIToken) Then
+            request = DirectCast(System.Net.WebRequest.Create(photoRequestUri), System.Net.HttpWebRequest)
+            If Not String.IsNullOrEmpty(strAPIToken) Then
                 request.Headers("Authorization") = "Bearer " & strAPIToken
             End If
+            request.Accept = "application/json"
+            request.Method = requestMethod
             If requestMethod = "POST" Or requestMethod = "PUT" Then
                 Try
+                    request.ContentType = "application/json"
+                    request.ContentLength = data.Length
                     requestStream = request.GetRequestStream
                     requestStream.Write(data, 0, data.Length)
                 Catch ex As Exception
@@ -506,7 +515,7 @@ Partial Public Class CSSharedFunctions
                 Next
             ElseIf oJSON.GetType Is GetType(Object()) Then
                 For Each oEntry As Object In oJSON
-                    If oEntry.GetType Is GetType(Dictionary(Of String, Object)) OrElse oEntry.GetType Is GetType(Object()) Then
+                    If Not oEntry Is Nothing AndAlso (oEntry.GetType Is GetType(Dictionary(Of String, Object)) OrElse oEntry.GetType Is GetType(Object())) Then
                         Dim Resp As Object = JSON_GetFirstValueByKey(strKey, oEntry)
                         If Not Resp Is Nothing Then
                             Return Resp
