@@ -2391,7 +2391,7 @@ Partial Public Class CSSharedFunctions
             ElseIf oJSON.GetType Is GetType(Object()) Then
                 Dim objXP As Object
                 For Each objXP In oJSON
-                    If objXP.GetType Is GetType(Dictionary(Of String, Object)) OrElse objXP.GetType Is GetType(Object()) Then
+                    If objXP IsNot Nothing AndAlso (objXP.GetType Is GetType(Dictionary(Of String, Object)) OrElse objXP.GetType Is GetType(Object())) Then
                         Dim objValue As Object = JSON_GetFirstNodeKeyValue(strKey, strValue, objXP)
                         If objValue IsNot Nothing Then
                             Return objValue

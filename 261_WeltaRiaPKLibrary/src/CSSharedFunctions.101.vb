@@ -58,7 +58,7 @@ Partial Public Class CSSharedFunctions
                 For Each json As Object In oJSON
                     ' Array elements are searched in order; only dictionaries and nested arrays
                     ' are descended into.
-                    If json.GetType() Is GetType(Dictionary(Of String, Object)) OrElse json.GetType() Is GetType(Object()) Then
+                    If Not json Is Nothing AndAlso (json.GetType() Is GetType(Dictionary(Of String, Object)) OrElse json.GetType() Is GetType(Object())) Then
                         ' Value is a type that we can evaluate.  (Simple JSON types are null, bool, int, float, datetime, string. Complex types are object and array)
                         ' Recurse until end of expression tree (last simple type), then bubble the value back up.
                         Dim oValueDictionary As Object = JSON_GetFirstNodeKeyValue(strKey, strValue, json)
