@@ -1708,7 +1708,7 @@ Partial Public Class CSSharedFunctions
             Else
                 ' Only the plain internal icon is cleared here. A non-internal answer left with
                 ' the default icon keeps it.
-                If oA.InfoLinkIconURL = CSSharedFunctions.MilenixInternalQAIconURL Then
+                If oA.InfoLinkIconURL = CSSharedFunctions.MilenixInternalQAIconURL Or oA.InfoLinkIconURL = CSSharedFunctions.MilenixInternalQAIconURL_Default Then
                     oA.InfoLinkIconURL = Nothing
                 End If
                 If oA.InfoLinkToolTipMessage = CSSharedFunctions.MilenixInternalQAMessage Then
@@ -1730,7 +1730,7 @@ Partial Public Class CSSharedFunctions
             oQuestion.InfoLinkToolTipMessage = CSSharedFunctions.MilenixInternalQAMessage
             oQuestion.InfoLinkURL = strURL
         Else
-            If oQuestion.InfoLinkIconURL = CSSharedFunctions.MilenixInternalQAIconURL Then
+            If oQuestion.InfoLinkIconURL = CSSharedFunctions.MilenixInternalQAIconURL Or oQuestion.InfoLinkIconURL = CSSharedFunctions.MilenixInternalQAIconURL_Default Then
                 oQuestion.InfoLinkIconURL = Nothing
             End If
             If oQuestion.InfoLinkToolTipMessage = CSSharedFunctions.MilenixInternalQAMessage Then
@@ -1942,7 +1942,7 @@ Partial Public Class CSSharedFunctions
                     End If
                 End If
             Else
-                If oA.InfoLinkIconURL = CSSharedFunctions.MilenixInternalQAIconURL Then
+                If oA.InfoLinkIconURL = CSSharedFunctions.MilenixInternalQAIconURL Or oA.InfoLinkIconURL = CSSharedFunctions.MilenixInternalQAIconURL_Default Then
                     oA.InfoLinkIconURL = Nothing
                 End If
                 If oA.InfoLinkToolTipMessage = CSSharedFunctions.MilenixInternalQAMessage Then
@@ -1964,7 +1964,7 @@ Partial Public Class CSSharedFunctions
             oQuestion.InfoLinkToolTipMessage = CSSharedFunctions.MilenixInternalQAMessage
             oQuestion.InfoLinkURL = strURL
         Else
-            If oQuestion.InfoLinkIconURL = CSSharedFunctions.MilenixInternalQAIconURL Then
+            If oQuestion.InfoLinkIconURL = CSSharedFunctions.MilenixInternalQAIconURL Or oQuestion.InfoLinkIconURL = CSSharedFunctions.MilenixInternalQAIconURL_Default Then
                 oQuestion.InfoLinkIconURL = Nothing
             End If
             If oQuestion.InfoLinkToolTipMessage = CSSharedFunctions.MilenixInternalQAMessage Then

@@ -288,7 +288,7 @@ Partial Public Class CSSharedFunctions
                 End If
 
             Else
-                If ans.InfoLinkIconURL = MilenixInternalQAIconURL Then ans.InfoLinkIconURL = Nothing
+                If ans.InfoLinkIconURL = MilenixInternalQAIconURL Or ans.InfoLinkIconURL = MilenixInternalQAIconURL_Default Then ans.InfoLinkIconURL = Nothing
                 If ans.InfoLinkToolTipMessage = MilenixInternalQAMessage Then ans.InfoLinkToolTipMessage = Nothing
                 If ans.InfoLinkURL = InternalInfoLink Then ans.InfoLinkURL = Nothing
             End If
@@ -303,7 +303,7 @@ Partial Public Class CSSharedFunctions
             oQuestion.InfoLinkToolTipMessage = MilenixInternalQAMessage
             oQuestion.InfoLinkURL = InternalInfoLink
         Else
-            If oQuestion.InfoLinkIconURL = MilenixInternalQAIconURL Then oQuestion.InfoLinkIconURL = Nothing
+            If oQuestion.InfoLinkIconURL = MilenixInternalQAIconURL Or oQuestion.InfoLinkIconURL = MilenixInternalQAIconURL_Default Then oQuestion.InfoLinkIconURL = Nothing
             If oQuestion.InfoLinkToolTipMessage = MilenixInternalQAMessage Then oQuestion.InfoLinkToolTipMessage = Nothing
             If oQuestion.InfoLinkURL = InternalInfoLink Then oQuestion.InfoLinkURL = Nothing
         End If
@@ -503,7 +503,7 @@ Partial Public Class CSSharedFunctions
 
             Else
                 'Resets the icon, message and heading for non Internal Options
-                If ans.InfoLinkIconURL = MilenixInternalQAIconURL Then ans.InfoLinkIconURL = Nothing
+                If ans.InfoLinkIconURL = MilenixInternalQAIconURL Or ans.InfoLinkIconURL = MilenixInternalQAIconURL_Default Then ans.InfoLinkIconURL = Nothing
                 If ans.InfoLinkToolTipMessage = MilenixInternalQAMessage Then ans.InfoLinkToolTipMessage = Nothing
                 If ans.InfoLinkURL = InternalInfoLink Then ans.InfoLinkURL = Nothing
 
@@ -521,7 +521,7 @@ Partial Public Class CSSharedFunctions
             oQuestion.InfoLinkToolTipMessage = MilenixInternalQAMessage
             oQuestion.InfoLinkURL = InternalInfoLink
         Else
-            If oQuestion.InfoLinkIconURL = MilenixInternalQAIconURL Then oQuestion.InfoLinkIconURL = Nothing
+            If oQuestion.InfoLinkIconURL = MilenixInternalQAIconURL Or oQuestion.InfoLinkIconURL = MilenixInternalQAIconURL_Default Then oQuestion.InfoLinkIconURL = Nothing
             If oQuestion.InfoLinkToolTipMessage = MilenixInternalQAMessage Then oQuestion.InfoLinkToolTipMessage = Nothing
             If oQuestion.InfoLinkURL = InternalInfoLink Then oQuestion.InfoLinkURL = Nothing
         End If
