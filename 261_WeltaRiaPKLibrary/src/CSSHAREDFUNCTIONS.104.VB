@@ -579,7 +579,7 @@ Partial Public Class CSSharedFunctions
             TopMostY = Single.MinValue
             BottomMostY = Single.MaxValue
 
-            SmallestDLOWidth = Single.MinValue
+            SmallestDLOWidth = Single.MaxValue
         End Sub
 
         Public ReadOnly Property OverallWidth() As Single

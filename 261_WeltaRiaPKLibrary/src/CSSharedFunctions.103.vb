@@ -436,7 +436,7 @@ Partial Public Class CSSharedFunctions
                         DLOBoundingBox.BottomMostY = Math.Min(DLOBoundingBox.BottomMostY, modelGlass.DOStartY)
                         DLOBoundingBox.TopMostY = Math.Max(DLOBoundingBox.TopMostY, modelGlass.DOStartY + modelGlass.DOHeight)
 
-                        DLOBoundingBox.SmallestDLOWidth = Math.Max(DLOBoundingBox.SmallestDLOWidth, modelGlass.DOWidth)
+                        DLOBoundingBox.SmallestDLOWidth = Math.Min(DLOBoundingBox.SmallestDLOWidth, modelGlass.DOWidth)
                     Next
                 Next
 
