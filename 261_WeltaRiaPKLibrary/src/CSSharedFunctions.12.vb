@@ -30,7 +30,7 @@ Partial Public Class CSSharedFunctions
 
                 If eachSubWindow.SubUnitName.Contains("Glass") Then
 
-                    ' A sub-window with no glass is skipped, which keeps glass(0) below in range.
+                    ' A sub-window with no glass is skipped.
                     If eachSubWindow.glass.Count > 0 Then
 
                         For Each eachGlass As Glass In eachSubWindow.glass
@@ -47,12 +47,12 @@ Partial Public Class CSSharedFunctions
                             oADP = oWindow.LibraryObject.RunPKLibraryClassFunction(LIBRARY_TYPE.ParadigmPlus, _
                                                                                    "BillOfMaterials_Glass", _
                                                                                    "GenerateADPFromGlass", _
-                                                                                   New Object() {eachSubWindow.glass(0)})
+                                                                                   New Object() {eachGlass})
 
                             ' When the parametric shape is Unknown, the glass's own shape is used
                             ' instead. A UserDraw glass keeps Unknown and never matches.
-                            If oADP.Shape = ExtendedShapes.Unknown And Not eachSubWindow.glass(0).GlassShape = WindowTypes.UserDraw Then
-                                oADP.Shape = eachSubWindow.glass(0).GlassShape
+                            If oADP.Shape = ExtendedShapes.Unknown And Not eachGlass.GlassShape = WindowTypes.UserDraw Then
+                                oADP.Shape = eachGlass.GlassShape
                             End If
 
                             Select Case oADP.Shape
@@ -109,12 +109,12 @@ Partial Public Class CSSharedFunctions
                             oADP = oWindow.LibraryObject.RunPKLibraryClassFunction(LIBRARY_TYPE.ParadigmPlus, _
                                                                                    "BillOfMaterials_Glass", _
                                                                                    "GenerateADPFromGlass", _
-                                                                                   New Object() {eachSubWindow.glass(0)})
+                                                                                   New Object() {eachGlass})
 
                             ' A UserDraw glass with no parametric shape stays Unknown and cannot
                             ' match.
-                            If oADP.Shape = ExtendedShapes.Unknown And Not eachSubWindow.glass(0).GlassShape = WindowTypes.UserDraw Then
-                                oADP.Shape = eachSubWindow.glass(0).GlassShape
+                            If oADP.Shape = ExtendedShapes.Unknown And Not eachGlass.GlassShape = WindowTypes.UserDraw Then
+                                oADP.Shape = eachGlass.GlassShape
                             End If
 
                             Select Case oADP.Shape
@@ -171,10 +171,10 @@ Partial Public Class CSSharedFunctions
                             oADP = oWindow.LibraryObject.RunPKLibraryClassFunction(LIBRARY_TYPE.ParadigmPlus, _
                                                                                    "BillOfMaterials_Glass", _
                                                                                    "GenerateADPFromGlass", _
-                                                                                   New Object() {eachSubWindow.glass(0)})
+                                                                                   New Object() {eachGlass})
 
-                            If oADP.Shape = ExtendedShapes.Unknown And Not eachSubWindow.glass(0).GlassShape = WindowTypes.UserDraw Then
-                                oADP.Shape = eachSubWindow.glass(0).GlassShape
+                            If oADP.Shape = ExtendedShapes.Unknown And Not eachGlass.GlassShape = WindowTypes.UserDraw Then
+                                oADP.Shape = eachGlass.GlassShape
                             End If
 
                             Select Case oADP.Shape
@@ -231,10 +231,10 @@ Partial Public Class CSSharedFunctions
                             oADP = oWindow.LibraryObject.RunPKLibraryClassFunction(LIBRARY_TYPE.ParadigmPlus, _
                                                                                    "BillOfMaterials_Glass", _
                                                                                    "GenerateADPFromGlass", _
-                                                                                   New Object() {eachSubWindow.glass(0)})
+                                                                                   New Object() {eachGlass})
 
-                            If oADP.Shape = ExtendedShapes.Unknown And Not eachSubWindow.glass(0).GlassShape = WindowTypes.UserDraw Then
-                                oADP.Shape = eachSubWindow.glass(0).GlassShape
+                            If oADP.Shape = ExtendedShapes.Unknown And Not eachGlass.GlassShape = WindowTypes.UserDraw Then
+                                oADP.Shape = eachGlass.GlassShape
                             End If
                             Select Case oADP.Shape
                                 Case ExtendedShapes.GSEllipseLegs
@@ -290,10 +290,10 @@ Partial Public Class CSSharedFunctions
                             oADP = oWindow.LibraryObject.RunPKLibraryClassFunction(LIBRARY_TYPE.ParadigmPlus, _
                                                                                    "BillOfMaterials_Glass", _
                                                                                    "GenerateADPFromGlass", _
-                                                                                   New Object() {eachSubWindow.glass(0)})
+                                                                                   New Object() {eachGlass})
 
-                            If oADP.Shape = ExtendedShapes.Unknown And Not eachSubWindow.glass(0).GlassShape = WindowTypes.UserDraw Then
-                                oADP.Shape = eachSubWindow.glass(0).GlassShape
+                            If oADP.Shape = ExtendedShapes.Unknown And Not eachGlass.GlassShape = WindowTypes.UserDraw Then
+                                oADP.Shape = eachGlass.GlassShape
                             End If
                             Select Case oADP.Shape
                                 Case ExtendedShapes.GSEllipse
