@@ -711,7 +711,7 @@ ExitFunction:
                 If Not oWindow.QuestionGroups("Unit").Questions("Profile") Is Nothing Then
                     If oWindow.QuestionGroups("Unit").Questions("Profile").Visible Then
                         ' Both the UID134 and URID134 profiles count as this transom.
-                        If oWindow.QuestionGroups("Unit").Questions("Profile").CurrentStringValue.ToString = "UID134" Or oWindow.QuestionGroups("Unit").Questions("Profile").CurrentStringValue.ToString = "URID134" Then Return True
+                        If Not oWindow.QuestionGroups("Unit").Questions("Profile").CurrentStringValue Is Nothing AndAlso (oWindow.QuestionGroups("Unit").Questions("Profile").CurrentStringValue.ToString = "UID134" Or oWindow.QuestionGroups("Unit").Questions("Profile").CurrentStringValue.ToString = "URID134") Then Return True
                     End If
                 End If
             End If
@@ -730,7 +730,7 @@ ExitFunction:
                 If Not oWindow.QuestionGroups("Unit").Questions("Profile") Is Nothing Then
                     If oWindow.QuestionGroups("Unit").Questions("Profile").Visible Then
                         ' Both the UID214 and URID214 profiles count as this transom.
-                        If oWindow.QuestionGroups("Unit").Questions("Profile").CurrentStringValue.ToString = "UID214" Or oWindow.QuestionGroups("Unit").Questions("Profile").CurrentStringValue.ToString = "URID214" Then Return True
+                        If Not oWindow.QuestionGroups("Unit").Questions("Profile").CurrentStringValue Is Nothing AndAlso (oWindow.QuestionGroups("Unit").Questions("Profile").CurrentStringValue.ToString = "UID214" Or oWindow.QuestionGroups("Unit").Questions("Profile").CurrentStringValue.ToString = "URID214") Then Return True
                     End If
                 End If
             End If
