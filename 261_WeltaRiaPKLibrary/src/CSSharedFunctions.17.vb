@@ -154,7 +154,7 @@ Partial Public Class CSSharedFunctions
                    Or (oWindow.SeriesName = "Classic Series" And bIsRad1 And Not bIsRndTp And (bIsCasTrnPic Or bIsDblSnlHngTrn Or bIsSwnDorTrn Or bIsSldDorTrn Or (bIsStdSPr And bIsCasPrd))) Then
                 bOK = True
             End If
-            If (oWindow.SeriesName = "Heritage Series" And (sSeriesChgCol <> "Visible Interior and Exterior" Or sSeriesChgCol <> "Visible Interior" Or sSeriesChgCol <> "Specify") And (sSpeciesCol <> "Pine" Or sFrameSpcCol <> "Pine" Or sSashMaterial <> "Pine") And (sFrmExtFin <> "Unfinished" Or sSashExtFin <> "Unfinished")) Then
+            If (oWindow.SeriesName = "Heritage Series" And (sSeriesChgCol <> "Visible Interior and Exterior" And sSeriesChgCol <> "Visible Interior" And sSeriesChgCol <> "Specify") And (sSpeciesCol <> "Pine" Or sFrameSpcCol <> "Pine" Or sSashMaterial <> "Pine") And (sFrmExtFin <> "Unfinished" Or sSashExtFin <> "Unfinished")) Then
                 bOK = True
             End If
             ' And binds tighter than Or here, so either Mica 70% Fluoropolymer finish sets the
