@@ -609,7 +609,7 @@ Partial Public Class CSSharedFunctions
 
             sComponentPart = GetQuestionCurrentBackEndValue(oParentWindow, "Unit", "Component Part")
             sComponentPartType = GetQuestionCurrentBackEndValue(oParentWindow, "Unit", "Component Part Type")
-            sReplacementComponentPartType = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Replacement Component Part Type")
+            sReplacementComponentPartType = GetQuestionCurrentBackEndValue(oParentWindow, "Unit", "Replacement Component Part Type")
             bComponentParts = CC_IsComponentParts(oParentWindow)
 
             '   Type is hardware except glass
