@@ -407,18 +407,18 @@ Partial Public Class CSSharedFunctions
             Dim sCompPartType As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oTopWin, "Unit", "Component Part Type", True, "")
             Dim sWhichPiece As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oTopWin, "Unit", "Which Piece", True, "")
             Dim sHinging As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oTopWin, "Unit", "Hinging", True, "")
-            Dim sRepComponentPartType As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Replacement Component Part Type", True, "")
+            Dim sRepComponentPartType As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oTopWin, "Unit", "Replacement Component Part Type", True, "")
             Dim bIsVenting As Boolean = CSSharedFunctions.CC_IsAnyCSAWVenting(oWindow)
 
-            Dim bIsCompParts As Boolean = CSSharedFunctions.CC_IsComponentParts(oWindow)
+            Dim bIsCompParts As Boolean = CSSharedFunctions.CC_IsComponentParts(oTopWin)
 
             'In case of component parts
             If sCompPartType = "" And bIsCompParts = True Then
-                sCompPartType = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Component Part Type", False, "")
+                sCompPartType = CSSharedFunctions.GetQuestionCurrentBackEndValue(oTopWin, "Unit", "Component Part Type", False, "")
                 ' Which Piece is re-read with False only inside the component parts fallback, and
                 ' only when its first read came back empty.
                 If sWhichPiece = "" Then
-                    sWhichPiece = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Which Piece", False, "")
+                    sWhichPiece = CSSharedFunctions.GetQuestionCurrentBackEndValue(oTopWin, "Unit", "Which Piece", False, "")
                 End If
             End If
 
@@ -429,7 +429,7 @@ Partial Public Class CSSharedFunctions
             ElseIf (sCompPartType = "Stops/Operator Cover") Or (sRepComponentPartType = "Stops/Operator Cover") Then
                 For Each oWin As AWindow In oWindow.ParentWindowset.Windows
                     If sWhichPiece = "" Then
-                        sWhichPiece = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Which Piece", False, "")
+                        sWhichPiece = CSSharedFunctions.GetQuestionCurrentBackEndValue(oTopWin, "Unit", "Which Piece", False, "")
                     End If
                     If (sWhichPiece = "Head") Or (sWhichPiece = "Left") Or (sWhichPiece = "Right") Or (sWhichPiece = "Radius Piece Only") Then
                         Return True
