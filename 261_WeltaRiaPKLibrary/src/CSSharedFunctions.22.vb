@@ -612,6 +612,8 @@ Inherits VSAPKLibrary
 
             If oWindow.Shape <> WindowTypes.XD Then Return False
 
+            Return True
+
         End If
 
         Return False
