@@ -277,11 +277,13 @@ Partial Public Class CSSharedFunctions
     Public Shared Function CC_IsForgent6080DSAuthorized(ByVal oWindow As Window) As Boolean
         If Not oWindow Is Nothing Then
             'Check if the client should be able to see 6080DS
+            If CC_IsInternal(oWindow) Then
+                Return True
+            End If
             If Not oWindow.clientInfo Is Nothing Then
                 If Not oWindow.clientInfo.Groupings Is Nothing Then
                     For Each Grouping As ClientGrouping In oWindow.clientInfo.Groupings
-                        ' Internal users are authorized only from inside the loop. An internal
-                        ' user whose groupings list is null or empty gets False.
+                        ' Internal users are authorized above, whatever their groupings.
                         If Grouping.IntegrationID = "6080DS" Or CC_IsInternal(oWindow) Then
                             Return True
                         End If
