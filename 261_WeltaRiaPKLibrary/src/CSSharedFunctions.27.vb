@@ -409,7 +409,7 @@ Partial Public Class CSSharedFunctions
                 If sAttributeValue <> "" And sAttributeValue <> "-" Then
                     Return True
                 End If
-            ElseIf sCustomWoodPartProfile IsNot Nothing Or sCustomWoodPartProfile <> "" Then
+            ElseIf sCustomWoodPartProfile IsNot Nothing AndAlso sCustomWoodPartProfile <> "" Then
                 Dim sWoodPart As String = ""
                 Dim dtWoodParts As DataTable = BOM_GetWoodPartsProfile(oWindow.LibraryObject, sCustomWoodPartProfile)
 
