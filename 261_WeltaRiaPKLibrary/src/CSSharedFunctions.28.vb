@@ -149,8 +149,8 @@ Partial Public Class CSSharedFunctions
     ''' Existing Function in Functions.vb file
     ''' </remarks>
     Public Shared Function GetMaxTestReportSize(ByVal Common As AVSACommon, ByVal SourceWindow As AWindow, ByVal strReturn As String) As Single
-        ' These flags are declared outside the loop and never reset. Once one size range sets
-        ' them, they stay True for every later range and for tSizeRange.
+        ' These flags are declared outside the loop. The width and height flags are cleared
+        ' at the start of each size range, so each range is judged on its own.
         Dim blnWidthExceeded As Boolean = False
         Dim blnHeightExceeded As Boolean = False
         Dim blnSizeExceeded As Boolean = False
@@ -181,6 +181,8 @@ Partial Public Class CSSharedFunctions
         oMaxRatingProperties = CType(SourceWindow.LibraryObject.RunPKLibraryClassFunction(225, "CalcLimitations", "GetMaxTestReportSizes", New Object() {SourceWindow}), MaxRatingProperties)
         If oMaxRatingProperties IsNot Nothing Then
             For Each oSizeRange As SizeRange In oMaxRatingProperties.SizeRangeCombinations
+                blnWidthExceeded = False
+                blnHeightExceeded = False
                 fltLengthOne = oSizeRange.Width
                 fltHeightOne = oSizeRange.Height
                 ' Unit sizes and limits go through the same 0.015625 rounding, so both sides
