@@ -186,6 +186,7 @@ Partial Public Class CSSharedFunctions : Inherits VSAPKLibrary
         End If
         Dim blnProceed As Boolean = True
         If Not oWindow.Grilleapp Is Nothing AndAlso oWindow.Grilleapp.GAI <> 0 Then
+            blnProceed = False
             For Each oChildWin As Window In FindSubUnits(SourceWindow, "Glass")
                 For Each oGlass As Glass In oChildWin.glass
                     Dim strBackEnd As String = ""
