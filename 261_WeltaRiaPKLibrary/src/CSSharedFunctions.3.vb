@@ -20,14 +20,14 @@ Partial Public Class CSSharedFunctions
             Dim sHinging As String = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Hinging", True, "")
             ' Needs a Teutonic sliding name that is not a transom or window, and the Hinging
             ' answer must be exactly "SDLT".
-            If oWindow.ParentWindowset.Name.Contains("Sliding") And oWindow.ParentWindowset.Name.Contains("Teutonic") And Not (oWindow.ParentWindowset.Name.Contains("Transom") Or oWindow.ParentWindowset.Name.Contains("Window")) And sHinging = "SDLT" Then Return True
+            If oWindow.ParentWindowset IsNot Nothing AndAlso (oWindow.ParentWindowset.Name.Contains("Sliding") And oWindow.ParentWindowset.Name.Contains("Teutonic") And Not (oWindow.ParentWindowset.Name.Contains("Transom") Or oWindow.ParentWindowset.Name.Contains("Window")) And sHinging = "SDLT") Then Return True
         End If
         Return False
 
     End Function
 
     Public Shared Function CC_IsTeutonicSlidingDoorTransom(oWindow As ParadigmPlus.Window) As Boolean
-        If oWindow IsNot Nothing AndAlso (oWindow.ParentWindowset.Name.Contains("Sliding") And oWindow.ParentWindowset.Name.Contains("Teutonic") And oWindow.ParentWindowset.Name.Contains("Transom")) Then Return True Else Return False
+        If oWindow IsNot Nothing AndAlso oWindow.ParentWindowset IsNot Nothing AndAlso (oWindow.ParentWindowset.Name.Contains("Sliding") And oWindow.ParentWindowset.Name.Contains("Teutonic") And oWindow.ParentWindowset.Name.Contains("Transom")) Then Return True Else Return False
     End Function
 
     Public Shared Function CC_IsGAVPSlidingDoor(oWindow As ParadigmPlus.Window) As Boolean
