@@ -716,7 +716,7 @@ Partial Public Class CSSharedFunctions
                         Return True
                     ElseIf sNominalSizeNS.Contains("7-0x") And Not sModel = "Craftsman" Then
                         Return True
-                    ElseIf (sPanelStyleF.Contains("1 Lite Over 1 Panel") Or sPanelStyleF.Contains("1 Lite Over 2 Panels") Or sPanelStyleF.Contains("1 Lite Over Pet Portal")) And sNominalSizeNS = "2-6x7-0" Or sNominalSizeNS = "2-6x8-0" Or sNominalSizeNS = "5-0x7-0" Or sNominalSizeNS = "5-0x8-0" Then
+                    ElseIf (sPanelStyleF.Contains("1 Lite Over 1 Panel") Or sPanelStyleF.Contains("1 Lite Over 2 Panels") Or sPanelStyleF.Contains("1 Lite Over Pet Portal")) And (sNominalSizeNS = "2-6x7-0" Or sNominalSizeNS = "2-6x8-0" Or sNominalSizeNS = "5-0x7-0" Or sNominalSizeNS = "5-0x8-0") Then
                         Return True
                     ElseIf sNominalSizeNS.Contains("2-0x") Or sNominalSizeNS.Contains("4-0x") Then
                         Return True
