@@ -206,7 +206,7 @@ Partial Public Class CSSharedFunctions
             ' Split of an empty string gives one empty element, so UBound is 0. That happens
             ' when every lookup missed or when neither a hinge nor a clip applied, and the
             ' function then returns False.
-            If UBound(sLookupSplit) > 0 Then
+            If UBound(sLookupSplit) >= 2 Then
                 ' The lookup result is read as "::"-separated fields. Slot 1 reads index 2,
                 ' and slots 2, 3 and 4 read indexes 5, 8 and 11, so each slot spans three
                 ' fields and its third field holds "Screws". Example:
@@ -330,10 +330,10 @@ Partial Public Class CSSharedFunctions
                 End If
             End If
 
-            ' A result with two or three fields passes this guard as well, so slots 2 to 4
-            ' depend on the returned value holding enough fields for their index.
+            ' A result with fewer than six fields does not pass this guard, so the function
+            ' returns False when the returned value lacks a field at index 5.
             sLookupSplit = Split(sReturnValue, "::")
-            If UBound(sLookupSplit) > 0 Then
+            If UBound(sLookupSplit) >= 5 Then
                 sScrews = sLookupSplit(5)
                 If sScrews = "Screws" Then
                     Return True
@@ -453,7 +453,7 @@ Partial Public Class CSSharedFunctions
             End If
 
             sLookupSplit = Split(sReturnValue, "::")
-            If UBound(sLookupSplit) > 0 Then
+            If UBound(sLookupSplit) >= 8 Then
                 sScrews = sLookupSplit(8)
                 If sScrews = "Screws" Then
                     Return True
@@ -572,7 +572,7 @@ Partial Public Class CSSharedFunctions
             End If
 
             sLookupSplit = Split(sReturnValue, "::")
-            If UBound(sLookupSplit) > 0 Then
+            If UBound(sLookupSplit) >= 11 Then
                 sScrews = sLookupSplit(11)
                 If sScrews = "Screws" Then
                     Return True
