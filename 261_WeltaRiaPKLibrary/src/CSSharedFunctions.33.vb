@@ -275,6 +275,7 @@ Partial Public Class CSSharedFunctions
             sStatPocket = GetQuestionCurrentBackEndValue(oWindow, "Unit", "Pocket", True)
             If CC_IsAllStat(TopWindow) Then bAllStatExist = True
             If CustomValue("ReturnStatAmt", TopWindow.ParentCommon, TopWindow) <> 0 Then
+                iCounter = CSng(CustomValue("ReturnStatAmt", TopWindow.ParentCommon, TopWindow))
             End If
             If sStatPocket = "No Pocket(s)" And iCounter > 2 Or _
                  (sStatPocket = "Pocket on Left - ISV" Or sStatPocket = "Pocket on Right - ISV") And iCounter > 1 And Not bAllStatExist Then
@@ -427,7 +428,7 @@ Partial Public Class CSSharedFunctions
                 Return True
             ElseIf (bIsHeritage Or bIsClassic) And bSwingingDoorTransom And sFrameExtDepth >= 4.75 Then
                 Return True
-            ElseIf (sFrameType = "OGEE Direct Set" Or sFrameType = "Beveled Direct Set" And Not sModel.Contains("XL")) And sFrameExtDepth > 2.75 Then
+            ElseIf (sFrameType = "OGEE Direct Set" Or sFrameType = "Beveled Direct Set") And Not sModel.Contains("XL") And sFrameExtDepth > 2.75 Then
                 Return True
             ElseIf (sFrameType = "OGEE Direct Set" Or sFrameType = "Beveled Direct Set" And sModel.Contains("XL")) And sFrameExtDepth > 3.25 Then
                 Return True
