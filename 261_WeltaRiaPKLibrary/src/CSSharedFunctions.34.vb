@@ -85,13 +85,13 @@ Partial Public Class CSSharedFunctions
                 ' two elements.
                 If UBound(vSplit) > 0 Then
                     If vSplit(0).StartsWith("(") Then
-                        strCACode = vSplit(0).TrimStart(vSplit(0))
+                        strCACode = vSplit(0).TrimStart("("c)
                     End If
 
 
                 End If
                 If UBound(vSplit) >= 1 Then
-                    strMaterial = StrConv(vSplit(1).TrimStart(vSplit(1)), VbStrConv.ProperCase)
+                    strMaterial = StrConv(vSplit(1).Trim(), VbStrConv.ProperCase)
                 End If
                 strCACodeDesc = strCACode & "|" & strMaterial
             Else
@@ -105,11 +105,11 @@ Partial Public Class CSSharedFunctions
                     strCACodeDesc = "7610.90.00.80|Aluminum Door Extrusions"
                 End If
                 If strCategory.Contains("Hardware Parts") Or strCategory.Contains("Non-bulk issue purchased parts") Then
-                    ' For door products the Field1 text is kept as read.
+                    ' Door products get the door hardware code; all others get the window hardware code.
                     If bIsExtDoor = True Or bIsSlidDoor = True Or bIsINTDoor = True Or bIsLiftandSlide = True Then
+                        strCACodeDesc = "8302.41.60.15|Door Hardware"
                     Else
                         strCACodeDesc = "8302.41.60.80|Window Hardware"
-                        strCACodeDesc = "8302.41.60.15|Door Hardware"
 
                     End If
 
