@@ -200,4 +200,36 @@ Public Class SharedFunctionsTests
         Assert.Equal(weights(0), weights(1))
     End Sub
 
+    <Fact>
+    Public Sub AnXDDoorWithinTheScreenLimitsCanTakeTheScreen()
+        Dim windowset As New Windowset With {.Name = "XD Door", .DisplayName = "XD Door"}
+        windowset.LayoutQuestions.Add(New Question With {.BackendName = "Number of Panels Wide", .CurrentFloatValue = 1})
+        Dim oUnit = Unit(windowset, 0, "Classic Series")
+        Dim asUnit As AWindow = oUnit
+        asUnit.Shape = WindowTypes.XD
+        asUnit.Width = 30
+        asUnit.Height = 80
+
+        ' A one-wide XD door inside every size limit passes all the checks, so the screen is offered.
+        Assert.True(CSSharedFunctions.CustomCondition("IsXDScreenAvailable", oUnit))
+    End Sub
+
+    <Fact>
+    Public Sub AMultiSlideDoorWithThreeStationaryPanelsAndNoPocketTakesTheSecondaryStatPrice()
+        Using database As New LocalDatabase()
+            Dim oUnit = Unit(New Windowset With {.Name = "Multi Slide Door", .DisplayName = "Multi Slide Door"}, 0, "Classic Series")
+            Dim asUnit As AWindow = oUnit
+            asUnit.DataAccess = database.Open()
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New Hashtable}
+            asUnit.PropertyBag = New Hashtable
+            asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit"})
+            For Each question In {"Hinging|SSSA", "Pocket|No Pocket(s)"}
+                asUnit.QuestionGroups("Unit").Questions.Add(New Question With {.BackendName = question.Split("|"c)(0), .Visible = True, .CurrentAnswer = New Answer With {.BackendName = question.Split("|"c)(1)}})
+            Next
+
+            ' Three stationary panels (the stat count of the hinging) exceed the two a pocketless door includes.
+            Assert.True(CSSharedFunctions.CustomCondition("SecondaryStats", oUnit))
+        End Using
+    End Sub
+
 End Class
