@@ -38,4 +38,38 @@ Public Class RoutingTests
         Assert.Equal("Double Hung Assembly", productionLine(DoubleHung(WindowTypes.HalfRadius), "Bottom Sash"))
     End Sub
 
+    ''' <summary>A routings object run by name, as the bills of materials run it through the library.</summary>
+    Private Shared Function Routings() As Object
+        Return ClassFactoryTests.NewFactory().GetObject("pklibrary", "1029", "BillOfMaterials_Routings_AssemblyInstructions", 0)
+    End Function
+
+    <Fact>
+    Public Sub AnExteriorDoorsLaborIsWorkedOutWhenItsHingingHasNoVentingEntry()
+        Using database As New LocalDatabase()
+            Dim unit As AWindow = BillOfMaterialsClassTests.NewUnit(database, "Exterior Swinging Door", "Classic Series", "Unit Type", "Complete Unit", "Hinging", "X")
+            unit.ParentWindowset.LayoutQuestions.Add(New Question With {.BackendName = "Number of Panels Wide", .Visible = True, .CurrentFloatValue = 1})
+            unit.Dimensions.Add(New Dimension With {.BackendName = "Call Width", .CurrentAnswer = New Answer With {.BackendName = "3-0", .StringValue = "3-0"}})
+            unit.Dimensions.Add(New Dimension With {.BackendName = "Call Height", .CurrentAnswer = New Answer With {.BackendName = "6-8", .StringValue = "6-8"}})
+            Dim routing As Object = Routings()
+
+            ' Table 159 holds no venting count for this hinging: the door frame and one panel's sash labor, no venting labor.
+            Dim labor As Single = routing.GetType().GetMethod("AddLaborAssemblyInstructionsBradedor", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routing, New Object() {unit.ParentCommon, New TormeVex.MultilevelBom("Unit", 1)})
+
+            Assert.Equal(0.877 + 0.058 + 0.043 + 0.288, labor, 3)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ATripleSlidingWindowsFrameTakesTheSlidersSawProcessCode()
+        Using database As New LocalDatabase()
+            Dim unit As AWindow = BillOfMaterialsClassTests.NewUnit(database, "Triple Sliding Window", "Forgent Series", "Unit Type", "Complete Unit")
+            Dim frame As New TormeVex.MultilevelBom("Frame", 1)
+            Dim routing As Object = Routings()
+
+            routing.GetType().GetMethod("AddForgent_Saw_Welding_ColorCodeInstructions", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routing, New Object() {unit, frame})
+
+            Assert.Equal("FORDH", frame.Instructions.Item("Saw ProcessCode").Value)
+        End Using
+    End Sub
+
 End Class
