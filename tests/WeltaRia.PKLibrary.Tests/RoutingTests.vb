@@ -72,4 +72,58 @@ Public Class RoutingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AWoodUnitInNoMullGroupIsRoutedThroughToItsParentAssembly()
+        Using database As New LocalDatabase()
+            ' A unit whose window set stands in no window group: it has no sub mull group.
+            Dim unit As AWindow = BillOfMaterialsClassTests.NewUnit(database, "Double Hung", "Classic Series", "Unit Type", "Complete Unit")
+            unit.ParentWindowset.ParentWindowGroup = Nothing
+            unit.MultiLevelBOM.Add(New TormeVex.MultilevelBom("Unit", 1))
+            ' The entry the wrapping's bill always adds first.
+            Dim parent As New TormeVex.MultilevelBom("Parent Window Assembly Instructions", 1)
+            unit.ParentCommon.MultiLevelBOM.Add(parent)
+            Dim routing As Object = Routings()
+
+            routing.GetType().GetMethod("AddReportInstructions_Wood").Invoke(routing, New Object() {unit.ParentCommon})
+
+            Assert.Equal("Double Hung Assembly", unit.MultiLevelBOM(0).Instructions.Item("Work Center").Value)
+            Assert.Equal("None", parent.Instructions.Item("Mull Summary").Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AForgentDirectSetGlassShimWithoutACutLengthIsLeftOffTheCutPartsList()
+        Using database As New LocalDatabase()
+            Dim unit As AWindow = BillOfMaterialsClassTests.NewUnit(database, "Casement", "Forgent Series", "Unit Type", "Complete Unit")
+            unit.ParentWindowset.Name = "Forgent New Construction Direct Set"
+            Dim sash As New TormeVex.MultilevelBom("Sash", 1)
+            Dim shim As New TormeVex.MultilevelBomPart("Shim", 1) With {.Description = "Glass Shim"}
+            sash.Parts.Add(shim)
+            unit.MultiLevelBOM.Add(sash)
+            Dim routing As Object = Routings()
+
+            ' As the vinyl routing passes each remaining sash part, with or without a cut length.
+            routing.GetType().GetMethod("Add_1150M_CutPartsList", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routing,
+                New Object() {unit, sash, shim, "Casement"})
+
+            Assert.Empty(shim.Instructions)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AFrameInAFactoryMulledUnitGetsTheFactoryMullMoveLabel()
+        Using database As New LocalDatabase()
+            Dim unit As AWindow = BillOfMaterialsClassTests.NewUnit(database, "Casement", "Classic Series", "Unit Type", "Complete Unit")
+            unit.ParentCommon.Mulls.Add(New Mull With {.MullType = MullTypes.FactoryMull, .SelectedMullOption = New MullOption With {.BackendName = "Standard Mull"}})
+            Dim frame As New TormeVex.MultilevelBom("Frame", 1)
+            unit.MultiLevelBOM.Add(frame)
+            Dim routing As Object = Routings()
+
+            routing.GetType().GetMethod("Add_1154M_MoveLabelInstruction", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routing,
+                New Object() {unit, frame})
+
+            Assert.Equal("Factory Mull", frame.Instructions.Item("Move Label Info-Factory Mull").Value)
+        End Using
+    End Sub
+
 End Class
