@@ -126,4 +126,59 @@ Public Class RoutingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AFrameCrateOneSheetLongIsCutWholeFromItsCutoffs()
+        Dim routing As Object = Routings()
+        Dim unit As Window = DoubleHung(WindowTypes.Rectangle)
+        Dim asUnit As AWindow = unit
+        ' 89.5" wide: the crate is 89.5 + 6.5 = 96" long, so no full sheet is added.
+        asUnit.Width = 89.5F
+        asUnit.Height = 60.0F
+        Dim wrapping As New VSAWrapping
+        wrapping.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Casing-Jambs-Trim", .Name = "Casing-Jambs-Trim"})
+        wrapping.QuestionGroups("Casing-Jambs-Trim").Questions.Add(BillOfMaterialsClassTests.Answered("Jamb Depth", "4 9/16"""))
+        asUnit.ParentWrapping = wrapping
+        Dim frame As New TormeVex.MultilevelBom("Frame", 1)
+
+        routing.GetType().GetMethod("AddCrateLumberPartsAndInstructions", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routing, New Object() {unit, frame, "1081W - Crate Parts List"})
+
+        Dim cutLength = Function(description As String) (From part As TormeVex.MultilevelBomPart In frame.Parts Where part.Description = description Select CStr(part.Instructions("Cut Length").Value)).Single()
+        Assert.Equal("96", cutLength("1/2"" Plywood Top Cutoff"))
+        Assert.Equal("96", cutLength("3/4"" Plywood Sides Cutoff"))
+    End Sub
+
+    <Fact>
+    Public Sub ARadiusDoubleHungsFramePartsAndTheirChildrenGoOnTheFinalAssemblyList()
+        Dim routing As Object = Routings()
+        Dim frame As New TormeVex.MultilevelBom("Frame", 1)
+        Dim nosing As New TormeVex.MultilevelBomPart("Nosing") With {.Description = "Exterior Nosing"}
+        nosing.Instructions.Add(New TormeVex.MultilevelBomInstruction("Part Type", "Exterior Nosing"))
+        frame.Parts.Add(nosing)
+        Dim jambliner As New TormeVex.MultilevelBom("Jambliner", 1)
+        Dim liner As New TormeVex.MultilevelBomPart("Liner") With {.Description = "Jambliner"}
+        liner.Instructions.Add(New TormeVex.MultilevelBomInstruction("Part Type", "Jambliner"))
+        jambliner.Parts.Add(liner)
+        frame.Add(jambliner)
+
+        routing.GetType().GetMethod("Add_1299W_RadiusDoubleHungFinalAssemblyPartsList", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routing, New Object() {DoubleHung(WindowTypes.HalfRadius), frame})
+
+        For Each part As TormeVex.MultilevelBomPart In {nosing, liner}
+            Assert.NotNull(part.Instructions("1299W - Radius Double Hung Final Assembly Parts List"))
+            Assert.Null(part.Instructions("1298W - Radius Double Hung Sub Assembly Parts List"))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AnAluminumExteriorKBarWithoutAProfileStillGoesOnThePDLCutList()
+        Dim routing As Object = Routings()
+        Dim grille As New TormeVex.MultilevelBom("Grille", 1)
+        Dim bar As New TormeVex.MultilevelBomPart("KBar") With {.Description = "K-Bar"}
+        bar.Instructions.Add(New TormeVex.MultilevelBomInstruction("Part Type", "K-Bar"))
+        grille.Parts.Add(bar)
+
+        routing.GetType().GetMethod("Add_1168W_WoodExteriorPDLPartsList", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routing, New Object() {DoubleHung(WindowTypes.Rectangle), grille, bar, "Aluminum Exterior"})
+
+        Assert.Equal("Aluminum Exterior", bar.Instructions("1168W - PDL Cut Parts List").Value)
+    End Sub
+
 End Class
