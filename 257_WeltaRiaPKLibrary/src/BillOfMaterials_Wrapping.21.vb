@@ -79,7 +79,6 @@ Partial Public Class BillOfMaterials_Wrapping
             End If
 
             Dim mullCounter As Single = 0
-            Dim countbowbaymulls As Integer
             Dim mullExtPartID As String = ""
             Dim mullExtPartDesc As String = ""
             Dim allAreCasementProducts As Boolean = False
@@ -244,7 +243,7 @@ Partial Public Class BillOfMaterials_Wrapping
 
             For Each mull As Mull In mullsNotForMullComponents 'SMG.Mulls
                 ' Mulls with an undefined type, or with no option or answer selected, get no
-                ' BOM entry and do not advance countbowbaymulls.
+                ' BOM entry.
                 If Not mull.MullType = MullTypes.Undefined AndAlso Not mull.SelectedMullOption Is Nothing _
                 AndAlso Not mull.CurrentAnswer Is Nothing Then
                     'if not in above groups, continue adding mull parts
@@ -346,7 +345,6 @@ Partial Public Class BillOfMaterials_Wrapping
                     ' The entry is taken at the mull's own position in
                     ' mullsNotForMullComponents.
                     bomMullComp.Name = "Mull " & mullCounters(mullsNotForMullComponents.IndexOf(mull))
-                    countbowbaymulls = countbowbaymulls + 1
                     bomMullComp.Description = bomMullComp.Name
                     mullComps.Add(bomMullComp)
 

@@ -94,11 +94,7 @@ Partial Public Class BillOfMaterials_Routings_AssemblyInstructions
         strValue = GeneralMath.ConvertDecimalToFraction(sValue, 0.015625F, GeneralMath.RoundDirection.Nearest) & Chr(34)
         ' A leading space is removed so the text starts with its first character.
         If strValue.StartsWith(" ") Then strValue = strValue.Remove(0, 1)
-        If Not oAssembly.Instructions(strInstructionName & " (Fractional Inches)") Is Nothing Then
-            oAssembly.Instructions(strInstructionName & " (Fractional Inches)").Value = strValue
-        Else
-            oAssembly.Instructions.Add(New MultilevelBomInstruction(strInstructionName & " (Fractional Inches)", strValue))
-        End If
+        AddNewAssemblyInstruction(oAssembly, strInstructionName & " (Fractional Inches)", strValue)
     End Sub
     '------------------------------------------------------------------
     Private Sub AddNewPartInstruction(ByVal oPart As MultilevelBomPart, ByVal strInstructionName As String, ByVal strValue As String)

@@ -283,8 +283,7 @@ Partial Public Class CSSharedFunctions
             If Not oWindow.clientInfo Is Nothing Then
                 If Not oWindow.clientInfo.Groupings Is Nothing Then
                     For Each Grouping As ClientGrouping In oWindow.clientInfo.Groupings
-                        ' Internal users are authorized above, whatever their groupings.
-                        If Grouping.IntegrationID = "6080DS" Or CC_IsInternal(oWindow) Then
+                        If Grouping.IntegrationID = "6080DS" Then
                             Return True
                         End If
                     Next
