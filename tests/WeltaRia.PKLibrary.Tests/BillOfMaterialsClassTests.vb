@@ -142,8 +142,11 @@ Public Class BillOfMaterialsClassTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub AVinylMullsInteriorCoverIsOneCoverCutFromItsShareOfAStockLength()
+    ''' <summary>
+    ''' A vertical field mull's interior cover as the vinyl mull bill (VinylMullComponentGeoBom) adds it, no
+    ''' quantity given, its profile's stock length in table 215 being the one given.
+    ''' </summary>
+    Private Shared Function VinylMullInteriorCover(ByVal stockLength As Object) As MultilevelBomPart
         ' Table 214 gives the cover's profile, 213 the allowance on the mull's length.
         Using database As New LocalDatabase("INSERT INTO AttributesGroup VALUES (214, 0)", "INSERT INTO AttributesGroup VALUES (213, 0)",
                                             "INSERT INTO Attributes VALUES (214, 'Classic Series', 'MullCoverInterior', 'Standard Mull', 'MC1', '2000-01-01')",
@@ -155,22 +158,54 @@ Public Class BillOfMaterialsClassTests
             group.AddMull(mull)
             Dim cover As New MultilevelBomPart("MullCoverInterior", 1) With {.Description = "Interior Mull Cover Vertical White"}
             Dim mullBom As New MultilevelBom("Mull 1", 1)
-            ' The 144" stock length of the profile (table 215), as the bill reads its attribute tables.
+            ' The profile's row in table 215, as the bill reads its attribute tables.
             Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1028", "BillOfMaterials_Wrapping", 0)
             Dim stock As New System.Data.DataTable
             stock.Columns.Add("AttrValue")
             stock.Columns.Add("Attr2")
             stock.Columns.Add("Attr3")
-            stock.Rows.Add("MC1", "144", "White")
+            stock.Rows.Add("MC1", stockLength, "White")
             bill.PropertyBag = New Hashtable From {{"SELECT AttrValue, Attr2 FROM Attributes WHERE GroupID = 215 AND Attr1 = 'MC1'", stock},
                                                    {"SELECT AttrValue, Attr3 FROM Attributes WHERE GroupID = 215 AND Attr1 = 'MC1'", stock}}
 
-            ' As the vinyl mull bill (VinylMullComponentGeoBom) adds the cover: no quantity given.
             bill.GetType().GetMethod("MullPartInstructions", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill,
                 New Object() {unit.ParentCommon, mull, cover, mullBom, group, Type.Missing})
+            Return cover
+        End Using
+    End Function
 
-            Assert.Equal("1", cover.Instructions.Item("Quantity").Value)
-            Assert.Equal(48.5 / 144, cover.Value, 4)
+    <Fact>
+    Public Sub AVinylMullsInteriorCoverIsOneCoverCutFromItsShareOfAStockLength()
+        Dim cover As MultilevelBomPart = VinylMullInteriorCover("144")
+
+        Assert.Equal("1", cover.Instructions.Item("Quantity").Value)
+        Assert.Equal(48.5 / 144, cover.Value, 4)
+    End Sub
+
+    <Fact>
+    Public Sub AVinylMullCoverWhoseProfileHasNoStockLengthIsStillCutToItsMull()
+        ' The profile's row leaves its stock length empty.
+        Assert.Equal("48.5", VinylMullInteriorCover(DBNull.Value).Instructions.Item("Cut Length").Value)
+    End Sub
+
+    <Fact>
+    Public Sub AWindquestBrickmouldHeadPieceIsAsThickAsTheSillAndSidePiecesTakeIt()
+        Using database As New LocalDatabase()
+            Dim unit As AWindow = NewUnit(database, "Double Hung", "Windquest Series", "Unit Type", "Complete Unit")
+            Dim wrapping As New VSAWrapping
+            wrapping.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Casing-Jambs-Trim", .Name = "Casing-Jambs-Trim"})
+            unit.ParentWrapping = wrapping
+            Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1028", "BillOfMaterials_Wrapping", 0)
+
+            ' As the vinyl exterior casing bill sizes each piece of a 2" brickmould.
+            Dim offsets = Function(piece As String) CType(bill.GetType().GetMethod("VinylGetExteriorAccessoryPartOffsets", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill,
+                New Object() {unit.ParentCommon, piece, "2"" Brickmould"}), CompSettings)
+            Dim sill As CompSettings = offsets("Sill")
+            Dim head As CompSettings = offsets("Head")
+
+            Assert.Equal(1.625F, sill.HeadO)
+            Assert.Equal(sill.HeadO, head.HeadT)
+            Assert.Equal(1.625F, head.SillO)
         End Using
     End Sub
 

@@ -38,9 +38,10 @@ Public Class RoutingTests
         Assert.Equal("Double Hung Assembly", productionLine(DoubleHung(WindowTypes.HalfRadius), "Bottom Sash"))
     End Sub
 
-    ''' <summary>A routings object run by name, as the bills of materials run it through the library.</summary>
-    Private Shared Function Routings() As Object
-        Return ClassFactoryTests.NewFactory().GetObject("pklibrary", "1029", "BillOfMaterials_Routings_AssemblyInstructions", 0)
+    ''' <summary>One of the routings' own members, run by name as the bills of materials run the routings through the library.</summary>
+    Private Shared Function Run(ByVal member As String, ByVal ParamArray arguments() As Object) As Object
+        Dim routings As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "1029", "BillOfMaterials_Routings_AssemblyInstructions", 0)
+        Return routings.GetType().GetMethod(member, Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routings, arguments)
     End Function
 
     <Fact>
@@ -50,10 +51,9 @@ Public Class RoutingTests
             unit.ParentWindowset.LayoutQuestions.Add(New Question With {.BackendName = "Number of Panels Wide", .Visible = True, .CurrentFloatValue = 1})
             unit.Dimensions.Add(New Dimension With {.BackendName = "Call Width", .CurrentAnswer = New Answer With {.BackendName = "3-0", .StringValue = "3-0"}})
             unit.Dimensions.Add(New Dimension With {.BackendName = "Call Height", .CurrentAnswer = New Answer With {.BackendName = "6-8", .StringValue = "6-8"}})
-            Dim routing As Object = Routings()
 
             ' Table 159 holds no venting count for this hinging: the door frame and one panel's sash labor, no venting labor.
-            Dim labor As Single = routing.GetType().GetMethod("AddLaborAssemblyInstructionsBradedor", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routing, New Object() {unit.ParentCommon, New TormeVex.MultilevelBom("Unit", 1)})
+            Dim labor As Single = Run("AddLaborAssemblyInstructionsBradedor", unit.ParentCommon, New TormeVex.MultilevelBom("Unit", 1))
 
             Assert.Equal(0.877 + 0.058 + 0.043 + 0.288, labor, 3)
         End Using
@@ -64,9 +64,8 @@ Public Class RoutingTests
         Using database As New LocalDatabase()
             Dim unit As AWindow = BillOfMaterialsClassTests.NewUnit(database, "Triple Sliding Window", "Forgent Series", "Unit Type", "Complete Unit")
             Dim frame As New TormeVex.MultilevelBom("Frame", 1)
-            Dim routing As Object = Routings()
 
-            routing.GetType().GetMethod("AddForgent_Saw_Welding_ColorCodeInstructions", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routing, New Object() {unit, frame})
+            Run("AddForgent_Saw_Welding_ColorCodeInstructions", unit, frame)
 
             Assert.Equal("FORDH", frame.Instructions.Item("Saw ProcessCode").Value)
         End Using
@@ -82,9 +81,8 @@ Public Class RoutingTests
             ' The entry the wrapping's bill always adds first.
             Dim parent As New TormeVex.MultilevelBom("Parent Window Assembly Instructions", 1)
             unit.ParentCommon.MultiLevelBOM.Add(parent)
-            Dim routing As Object = Routings()
 
-            routing.GetType().GetMethod("AddReportInstructions_Wood").Invoke(routing, New Object() {unit.ParentCommon})
+            Run("AddReportInstructions_Wood", unit.ParentCommon)
 
             Assert.Equal("Double Hung Assembly", unit.MultiLevelBOM(0).Instructions.Item("Work Center").Value)
             Assert.Equal("None", parent.Instructions.Item("Mull Summary").Value)
@@ -100,11 +98,9 @@ Public Class RoutingTests
             Dim shim As New TormeVex.MultilevelBomPart("Shim", 1) With {.Description = "Glass Shim"}
             sash.Parts.Add(shim)
             unit.MultiLevelBOM.Add(sash)
-            Dim routing As Object = Routings()
 
             ' As the vinyl routing passes each remaining sash part, with or without a cut length.
-            routing.GetType().GetMethod("Add_1150M_CutPartsList", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routing,
-                New Object() {unit, sash, shim, "Casement"})
+            Run("Add_1150M_CutPartsList", unit, sash, shim, "Casement")
 
             Assert.Empty(shim.Instructions)
         End Using
@@ -117,10 +113,8 @@ Public Class RoutingTests
             unit.ParentCommon.Mulls.Add(New Mull With {.MullType = MullTypes.FactoryMull, .SelectedMullOption = New MullOption With {.BackendName = "Standard Mull"}})
             Dim frame As New TormeVex.MultilevelBom("Frame", 1)
             unit.MultiLevelBOM.Add(frame)
-            Dim routing As Object = Routings()
 
-            routing.GetType().GetMethod("Add_1154M_MoveLabelInstruction", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routing,
-                New Object() {unit, frame})
+            Run("Add_1154M_MoveLabelInstruction", unit, frame)
 
             Assert.Equal("Factory Mull", frame.Instructions.Item("Move Label Info-Factory Mull").Value)
         End Using
@@ -128,7 +122,6 @@ Public Class RoutingTests
 
     <Fact>
     Public Sub AFrameCrateOneSheetLongIsCutWholeFromItsCutoffs()
-        Dim routing As Object = Routings()
         Dim unit As Window = DoubleHung(WindowTypes.Rectangle)
         Dim asUnit As AWindow = unit
         ' 89.5" wide: the crate is 89.5 + 6.5 = 96" long, so no full sheet is added.
@@ -140,7 +133,7 @@ Public Class RoutingTests
         asUnit.ParentWrapping = wrapping
         Dim frame As New TormeVex.MultilevelBom("Frame", 1)
 
-        routing.GetType().GetMethod("AddCrateLumberPartsAndInstructions", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routing, New Object() {unit, frame, "1081W - Crate Parts List"})
+        Run("AddCrateLumberPartsAndInstructions", unit, frame, "1081W - Crate Parts List")
 
         Dim cutLength = Function(description As String) (From part As TormeVex.MultilevelBomPart In frame.Parts Where part.Description = description Select CStr(part.Instructions("Cut Length").Value)).Single()
         Assert.Equal("96", cutLength("1/2"" Plywood Top Cutoff"))
@@ -149,7 +142,6 @@ Public Class RoutingTests
 
     <Fact>
     Public Sub ARadiusDoubleHungsFramePartsAndTheirChildrenGoOnTheFinalAssemblyList()
-        Dim routing As Object = Routings()
         Dim frame As New TormeVex.MultilevelBom("Frame", 1)
         Dim nosing As New TormeVex.MultilevelBomPart("Nosing") With {.Description = "Exterior Nosing"}
         nosing.Instructions.Add(New TormeVex.MultilevelBomInstruction("Part Type", "Exterior Nosing"))
@@ -160,7 +152,7 @@ Public Class RoutingTests
         jambliner.Parts.Add(liner)
         frame.Add(jambliner)
 
-        routing.GetType().GetMethod("Add_1299W_RadiusDoubleHungFinalAssemblyPartsList", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routing, New Object() {DoubleHung(WindowTypes.HalfRadius), frame})
+        Run("Add_1299W_RadiusDoubleHungFinalAssemblyPartsList", DoubleHung(WindowTypes.HalfRadius), frame)
 
         For Each part As TormeVex.MultilevelBomPart In {nosing, liner}
             Assert.NotNull(part.Instructions("1299W - Radius Double Hung Final Assembly Parts List"))
@@ -170,13 +162,12 @@ Public Class RoutingTests
 
     <Fact>
     Public Sub AnAluminumExteriorKBarWithoutAProfileStillGoesOnThePDLCutList()
-        Dim routing As Object = Routings()
         Dim grille As New TormeVex.MultilevelBom("Grille", 1)
         Dim bar As New TormeVex.MultilevelBomPart("KBar") With {.Description = "K-Bar"}
         bar.Instructions.Add(New TormeVex.MultilevelBomInstruction("Part Type", "K-Bar"))
         grille.Parts.Add(bar)
 
-        routing.GetType().GetMethod("Add_1168W_WoodExteriorPDLPartsList", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(routing, New Object() {DoubleHung(WindowTypes.Rectangle), grille, bar, "Aluminum Exterior"})
+        Run("Add_1168W_WoodExteriorPDLPartsList", DoubleHung(WindowTypes.Rectangle), grille, bar, "Aluminum Exterior")
 
         Assert.Equal("Aluminum Exterior", bar.Instructions("1168W - PDL Cut Parts List").Value)
     End Sub
