@@ -126,14 +126,14 @@ Partial Public Class CSSharedFunctions
         ElseIf bVinyl = False And bCasementBay = True Then
             If strAngle <> "90" Then
                 If sIndSWBayBow = 24 Then bIndSWBow = True
-                If strCntrPict <> "Yes" And sCntrSWBay = 24 And oWindow.NumberOfUnits = 5 Then bCntrSWBay = True
-                If strCntrPict <> "Yes" And sCntrSWBay = 24 And oWindow.NumberOfUnits = 4 Then bCntrSWBay = True
+                If strCntrPict <> "Yes" And sCntrSWBay = 72 And oWindow.NumberOfUnits = 5 Then bCntrSWBay = True
+                If strCntrPict <> "Yes" And sCntrSWBay = 48 And oWindow.NumberOfUnits = 4 Then bCntrSWBay = True
                 If strCntrPict <> "Yes" And sCntrSWBay = 24 And oWindow.NumberOfUnits = 3 Then bCntrSWBay = True
             ElseIf strAngle = "90" Then
                 If sIndSWBayBow = 16 Then bIndSWBow = True
-                If strCntrPict <> "Yes" And sCntrSWBay = 48 And oWindow.NumberOfUnits = 4 Then bCntrSWBay = True
-                If strCntrPict <> "Yes" And sCntrSWBay = 72 And oWindow.NumberOfUnits = 5 Then bCntrSWBay = True
-                If strCntrPict <> "Yes" And sCntrSWBay = 48 And oWindow.NumberOfUnits = 3 Then bCntrSWBay = True
+                If strCntrPict <> "Yes" And sCntrSWBay = 24 And oWindow.NumberOfUnits = 4 Then bCntrSWBay = True
+                If strCntrPict <> "Yes" And sCntrSWBay = 24 And oWindow.NumberOfUnits = 5 Then bCntrSWBay = True
+                If strCntrPict <> "Yes" And sCntrSWBay = 24 And oWindow.NumberOfUnits = 3 Then bCntrSWBay = True
             End If
 
             If strCntrPict = "Yes" Then
@@ -270,8 +270,7 @@ Partial Public Class CSSharedFunctions
             If strAngle <> "90" Then
                 If sSmlBowSWBay = 24 Then bIndSWBow = True
                 ' In this function the required center width depends on unit count (5 units → 72,
-                ' 4 → 48, 3 → 24). The size check instead requires 24 for all three counts at
-                ' non-90 angles.
+                ' 4 → 48, 3 → 24). The size check uses the same rule at non-90 angles.
                 If strCntrPict <> "Yes" And sCntrSWBay = 72 And oWindow.NumberOfUnits = 5 Then bCntrSWBay = True
                 If strCntrPict <> "Yes" And sCntrSWBay = 48 And oWindow.NumberOfUnits = 4 Then bCntrSWBay = True
                 If strCntrPict <> "Yes" And sCntrSWBay = 24 And oWindow.NumberOfUnits = 3 Then bCntrSWBay = True
