@@ -633,13 +633,13 @@ Partial Public Class CSSharedFunctions
                 If GetQuestionCurrentBackEndValue(Window, "Performance", "Performance", True, "").Contains("High Velocity Hurricane Zone") Then
                     ' Each number can come from the plain question or from the " *" variant. A
                     ' value of "", "N/A" or "No" does not count as a number.
-                    If (Not (Window.QuestionGroups("Performance").Questions("R&D Test No.") Is Nothing) And
-                            Not (Window.QuestionGroups("Performance").Questions("R&D Test No.").CurrentStringValue.ToString = "") And
-                            Not (Window.QuestionGroups("Performance").Questions("R&D Test No.").CurrentStringValue.ToString = "N/A") And
-                            Not (Window.QuestionGroups("Performance").Questions("R&D Test No.").CurrentStringValue.ToString = "No")) Or
-                        (Not (Window.QuestionGroups("Performance").Questions("R&D Test No. *") Is Nothing) And
-                            Not (Window.QuestionGroups("Performance").Questions("R&D Test No. *").CurrentStringValue.ToString = "") And
-                            Not (Window.QuestionGroups("Performance").Questions("R&D Test No. *").CurrentStringValue.ToString = "N/A") And
+                    If (Not (Window.QuestionGroups("Performance").Questions("R&D Test No.") Is Nothing) AndAlso
+                            Not (Window.QuestionGroups("Performance").Questions("R&D Test No.").CurrentStringValue.ToString = "") AndAlso
+                            Not (Window.QuestionGroups("Performance").Questions("R&D Test No.").CurrentStringValue.ToString = "N/A") AndAlso
+                            Not (Window.QuestionGroups("Performance").Questions("R&D Test No.").CurrentStringValue.ToString = "No")) OrElse
+                        (Not (Window.QuestionGroups("Performance").Questions("R&D Test No. *") Is Nothing) AndAlso
+                            Not (Window.QuestionGroups("Performance").Questions("R&D Test No. *").CurrentStringValue.ToString = "") AndAlso
+                            Not (Window.QuestionGroups("Performance").Questions("R&D Test No. *").CurrentStringValue.ToString = "N/A") AndAlso
                             Not (Window.QuestionGroups("Performance").Questions("R&D Test No. *").CurrentStringValue.ToString = "No")) Then
                         bHVHZApproved = True
                     End If
@@ -647,13 +647,13 @@ Partial Public Class CSSharedFunctions
 
                 ' hm - *Hallmark No.
                 ' N/A, No and numbers as the answer will not be accepted this way
-                If (Not (Window.QuestionGroups("Performance").Questions("Hallmark No.") Is Nothing) And
-                        Not (Window.QuestionGroups("Performance").Questions("Hallmark No.").CurrentStringValue.ToString = "") And
-                        Not (Window.QuestionGroups("Performance").Questions("Hallmark No.").CurrentStringValue.ToString = "N/A") And
-                        Not (Window.QuestionGroups("Performance").Questions("Hallmark No.").CurrentStringValue.ToString = "No")) Or
-                    (Not (Window.QuestionGroups("Performance").Questions("Hallmark No. *") Is Nothing) And
-                        Not (Window.QuestionGroups("Performance").Questions("Hallmark No. *").CurrentStringValue.ToString = "") And
-                        Not (Window.QuestionGroups("Performance").Questions("Hallmark No. *").CurrentStringValue.ToString = "N/A") And
+                If (Not (Window.QuestionGroups("Performance").Questions("Hallmark No.") Is Nothing) AndAlso
+                        Not (Window.QuestionGroups("Performance").Questions("Hallmark No.").CurrentStringValue.ToString = "") AndAlso
+                        Not (Window.QuestionGroups("Performance").Questions("Hallmark No.").CurrentStringValue.ToString = "N/A") AndAlso
+                        Not (Window.QuestionGroups("Performance").Questions("Hallmark No.").CurrentStringValue.ToString = "No")) OrElse
+                    (Not (Window.QuestionGroups("Performance").Questions("Hallmark No. *") Is Nothing) AndAlso
+                        Not (Window.QuestionGroups("Performance").Questions("Hallmark No. *").CurrentStringValue.ToString = "") AndAlso
+                        Not (Window.QuestionGroups("Performance").Questions("Hallmark No. *").CurrentStringValue.ToString = "N/A") AndAlso
                         Not (Window.QuestionGroups("Performance").Questions("Hallmark No. *").CurrentStringValue.ToString = "No")) Then
                     bHMRKApproved = True
                     ' A valid number in this question turns on both the HMRK and the MDP labels.
@@ -662,26 +662,26 @@ Partial Public Class CSSharedFunctions
 
                 ' f - *FLDNO*
                 ' N/A, No and numbers as the answer will not be accepted this way
-                If (Not (Window.QuestionGroups("Performance").Questions("Florida Approval No.") Is Nothing) And
-                        Not (Window.QuestionGroups("Performance").Questions("Florida Approval No.").CurrentStringValue.ToString = "") And
-                        Not (Window.QuestionGroups("Performance").Questions("Florida Approval No.").CurrentStringValue.ToString = "N/A") And
-                        Not (Window.QuestionGroups("Performance").Questions("Florida Approval No.").CurrentStringValue.ToString = "No")) Or
-                    (Not (Window.QuestionGroups("Performance").Questions("Florida Approval No. *") Is Nothing) And
-                        Not (Window.QuestionGroups("Performance").Questions("Florida Approval No. *").CurrentStringValue.ToString = "") And
-                        Not (Window.QuestionGroups("Performance").Questions("Florida Approval No. *").CurrentStringValue.ToString = "N/A") And
+                If (Not (Window.QuestionGroups("Performance").Questions("Florida Approval No.") Is Nothing) AndAlso
+                        Not (Window.QuestionGroups("Performance").Questions("Florida Approval No.").CurrentStringValue.ToString = "") AndAlso
+                        Not (Window.QuestionGroups("Performance").Questions("Florida Approval No.").CurrentStringValue.ToString = "N/A") AndAlso
+                        Not (Window.QuestionGroups("Performance").Questions("Florida Approval No.").CurrentStringValue.ToString = "No")) OrElse
+                    (Not (Window.QuestionGroups("Performance").Questions("Florida Approval No. *") Is Nothing) AndAlso
+                        Not (Window.QuestionGroups("Performance").Questions("Florida Approval No. *").CurrentStringValue.ToString = "") AndAlso
+                        Not (Window.QuestionGroups("Performance").Questions("Florida Approval No. *").CurrentStringValue.ToString = "N/A") AndAlso
                         Not (Window.QuestionGroups("Performance").Questions("Florida Approval No. *").CurrentStringValue.ToString = "No")) Then
                     bFLApproved = True
                 End If
 
                 ' td - *Texas Dept of Insurance No
                 ' N/A, No and numbers as the answer will not be accepted this way
-                If (Not (Window.QuestionGroups("Performance").Questions("Texas Dept. of Insurance No.") Is Nothing) And
-                        Not (Window.QuestionGroups("Performance").Questions("Texas Dept. of Insurance No.").CurrentStringValue.ToString = "") And
-                        Not (Window.QuestionGroups("Performance").Questions("Texas Dept. of Insurance No.").CurrentStringValue.ToString = "N/A") And
-                        Not (Window.QuestionGroups("Performance").Questions("Texas Dept. of Insurance No.").CurrentStringValue.ToString = "No")) Or
-                    (Not (Window.QuestionGroups("Performance").Questions("Texas Dept. of Insurance No. *") Is Nothing) And
-                        Not (Window.QuestionGroups("Performance").Questions("Texas Dept. of Insurance No. *").CurrentStringValue.ToString = "") And
-                        Not (Window.QuestionGroups("Performance").Questions("Texas Dept. of Insurance No. *").CurrentStringValue.ToString = "N/A") And
+                If (Not (Window.QuestionGroups("Performance").Questions("Texas Dept. of Insurance No.") Is Nothing) AndAlso
+                        Not (Window.QuestionGroups("Performance").Questions("Texas Dept. of Insurance No.").CurrentStringValue.ToString = "") AndAlso
+                        Not (Window.QuestionGroups("Performance").Questions("Texas Dept. of Insurance No.").CurrentStringValue.ToString = "N/A") AndAlso
+                        Not (Window.QuestionGroups("Performance").Questions("Texas Dept. of Insurance No.").CurrentStringValue.ToString = "No")) OrElse
+                    (Not (Window.QuestionGroups("Performance").Questions("Texas Dept. of Insurance No. *") Is Nothing) AndAlso
+                        Not (Window.QuestionGroups("Performance").Questions("Texas Dept. of Insurance No. *").CurrentStringValue.ToString = "") AndAlso
+                        Not (Window.QuestionGroups("Performance").Questions("Texas Dept. of Insurance No. *").CurrentStringValue.ToString = "N/A") AndAlso
                         Not (Window.QuestionGroups("Performance").Questions("Texas Dept. of Insurance No. *").CurrentStringValue.ToString = "No")) Then
                     bTDIApproved = True
                 End If
