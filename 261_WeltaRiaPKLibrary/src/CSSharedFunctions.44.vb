@@ -400,6 +400,7 @@ Partial Public Class CSSharedFunctions
                     rushLeadTime = 16
                 ElseIf sGlsType.Contains("H-K LoE 180 surface #2") AndAlso sGlsCoating = "Glass Preserve with Neat+ Coating" Then
                     leadTime = 15
+                    rushLeadTime = 15
                 Else
                     leadTime = 6
                     rushLeadTime = 2
