@@ -122,7 +122,7 @@ Partial Public Class CSSharedFunctions
                             If dUnitWidth >= 11.5 And dUnitWidth <= 18.155 Then
                                 '5094774:Brake connector FB.GV.TO
                                 If strBEV <> "" Then strBEV += ":"
-                                strBEV += "4994774:Brake connector FB.GV.TO:1:Narrow window brake connector:" + CStr(dNarrowBrakeConnector)
+                                strBEV += "5094774:Brake connector FB.GV.TO:1:Narrow window brake connector:" + CStr(dNarrowBrakeConnector)
                             ElseIf dUnitWidth > 18.155 Then
                                 '5164490:Brake connector corner drive E1.W.FB-GV
                                 If strBEV <> "" Then strBEV += ":"
@@ -1713,7 +1713,7 @@ Partial Public Class CSSharedFunctions
                     ' "AR", or "All".
                     If iNumberOfPanelsWide = 2 And (strWhichAssembly = "Panel 1" And strHingeing = "AL" Or strWhichAssembly = "Panel 2" And strHingeing = "AR" Or strWhichAssembly = "All") Then
 
-                        If Not strDoorHoldersStops = "None" Then
+                        If Not strDoorHoldersStops = "None" And Not strDoorHoldersStops = "" Then
                             If strBEV <> "" Then strBEV += ":"
                             strBEV += strDoorStopsToUse + ":Concealed Overhead Door Hold-Open:1:Concealed Overhead Door Hold-Open:" + CStr(lDoorStopsPriceToUse)
                         End If
@@ -1789,7 +1789,7 @@ Partial Public Class CSSharedFunctions
                     ' one string.
                     If iNumberOfPanelsWide = 2 And (strWhichAssembly = "Panel 1" And strHingeing = "AR" Or strWhichAssembly = "Panel 2" And strHingeing = "AL" Or strWhichAssembly = "All") Then
 
-                        If Not strDoorHoldersStops = "None" Then
+                        If Not strDoorHoldersStops = "None" And Not strDoorHoldersStops = "" Then
                             If strBEV <> "" Then strBEV += ":"
                             strBEV += strDoorStopsToUse + ":Concealed Overhead Door Hold-Open:1:Concealed Overhead Door Hold-Open:" + CStr(lDoorStopsPriceToUse)
                         End If
@@ -2055,7 +2055,7 @@ Partial Public Class CSSharedFunctions
                         If strHingeing = "AL" Then
                             '5162420:Head Strike Plate For Left Active Door:1:Head Strike Plate For Left Active Door
                             If strBEV <> "" Then strBEV += ":"
-                            strBEV += "5162420:Head Strike Plate For Left Active Door:1:Head Strike Plate For Left Active Door:" + CStr(dHeadStrikePlatesForRightActiveDoor5161750)
+                            strBEV += "5162420:Head Strike Plate For Left Active Door:1:Head Strike Plate For Left Active Door:" + CStr(dHeadStrikePlatesForLeftActiveDoor5162420)
 
                         ElseIf strHingeing = "AR" Then
                             '5161750:Head Strike Plate For Right Active Door:1:Head Strike Plate For Right Active Door
