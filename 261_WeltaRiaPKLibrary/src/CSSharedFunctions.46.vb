@@ -334,7 +334,7 @@ Partial Public Class CSSharedFunctions
                     ' An end is 8 when mulled and 6 when not. For example, height 60 with the top
                     ' mulled gives 60 - 8 - 6 = 46. Then 46 / 16 - 1 = 1.875, which rounds up to 2
                     ' intermediate clips, so this edge takes 2 + 1 + 2 = 5 clips.
-                    sngAvailableHeight = oWindow.Height - sngTopHeight - sngBottomHeight
+                    sngAvailableHeight = oWID.Height - sngTopHeight - sngBottomHeight
                     ' The result is rounded up so a partial 16-unit span still gets a clip. CInt
                     ' then turns it into a whole count.
                     intSashesHigh = CInt(GeneralMath.Round(sngAvailableHeight / CSng(16) - 1, 1, GeneralMath.RoundDirection.Up))
@@ -354,7 +354,7 @@ Partial Public Class CSSharedFunctions
                     Else
                         sngBottomHeight = 6
                     End If
-                    sngAvailableHeight = oWindow.Height - sngTopHeight - sngBottomHeight
+                    sngAvailableHeight = oWID.Height - sngTopHeight - sngBottomHeight
                     intSashesHigh = CInt(GeneralMath.Round(sngAvailableHeight / CSng(16) - 1, 1, GeneralMath.RoundDirection.Up))
                     sngClipTotal = sngClipTotal + intSashesHigh
                 End If
@@ -374,7 +374,7 @@ Partial Public Class CSSharedFunctions
                     Else
                         sngRightWidth = 6
                     End If
-                    sngAvailableWidth = oWindow.Width - sngLeftWidth - sngRightWidth
+                    sngAvailableWidth = oWID.Width - sngLeftWidth - sngRightWidth
                     intSashesWide = CInt(GeneralMath.Round(sngAvailableWidth / CSng(16) - 1, 1, GeneralMath.RoundDirection.Up))
                     sngClipTotal = sngClipTotal + intSashesWide
                 End If
@@ -392,7 +392,7 @@ Partial Public Class CSSharedFunctions
                     Else
                         sngRightWidth = 6
                     End If
-                    sngAvailableWidth = oWindow.Width - sngLeftWidth - sngRightWidth
+                    sngAvailableWidth = oWID.Width - sngLeftWidth - sngRightWidth
                     intSashesWide = CInt(GeneralMath.Round(sngAvailableWidth / CSng(16) - 1, 1, GeneralMath.RoundDirection.Up))
                     sngClipTotal = sngClipTotal + intSashesWide
                 End If
