@@ -493,7 +493,7 @@ Partial Public Class CSSharedFunctions
 
                             ElseIf sWindowHardware = "Single Arm w/ Euro Hinges" Or sWindowHardware = "Ashlar Handle Single Arm w/ Euro Hinges" Then
                                 If sScreenType = "Retractable Screen" Or sScreenType = "Retractable Screen Prep" Then
-                                    iClearOpeningWidth = oWindow.Width - 14.8125
+                                    iClearOpeningWidth = oWindow.Width / 2 - 14.8125
                                     iClearOpeningHeight = oWindow.Height - 5.34375
                                 Else
                                     iClearOpeningWidth = oWindow.Width / 2 - 8.65625
