@@ -304,7 +304,9 @@ Partial Public Class CSSharedFunctions
                 Return ReturnJobSpecificationPGRatingOverage(oWindow)
 
             Case "ReturnCGIInspireVendoStatus"
-                Return CGIInspireVendoStatus(oWindow)
+                If Not oWindow Is Nothing Then
+                    Return CGIInspireVendoStatus(oWindow)
+                End If
             Case Else
 
         End Select
