@@ -719,9 +719,6 @@ Partial Public Class CSSharedFunctions
                             ElseIf strDoorHandle.Contains("Basic") And strBYMSVintage <> "Current Construction" Then
                                 strBYMSHardWareColor = "Sgl-Classic"
                             End If
-                            If strSeriesName = "Classic Series" And strBYMSVintage = "Current Construction" Then
-                                strBYMSHardWareColor = "Sgl-Classic"
-                            End If
 
                         Else
                             ' The Pre-#404 multi-point test comes last. Its answer text
@@ -742,6 +739,9 @@ Partial Public Class CSSharedFunctions
                             ElseIf strDoorHandle.Contains("Pre-#404") And strDoorHandle.Contains("Multi") Then
                                 strBYMSHardWareColor = "MptPre-#404"
                             End If
+                        End If
+                        If strSeriesName = "Classic Series" And strBYMSVintage = "Current Construction" Then
+                            strBYMSHardWareColor = "Sgl-Classic"
                         End If
                     ElseIf strBYMSComponentName = "Dummy Handleset" Then
                         ' Dummy handlesets: older vintages need only Multi or Single.
