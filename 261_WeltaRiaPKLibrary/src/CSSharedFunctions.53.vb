@@ -102,7 +102,7 @@ Partial Public Class CSSharedFunctions
             If tempDataTable.Rows.Count > 0 Then
                 'Locates Part Table
                 For Each tempDataRow In tempDataTable.Rows
-                    strPartSO = tempDataRow("NAME").ToString
+                    strPartSO = tempDataRow("CODE").ToString
 
                 Next
 
@@ -233,7 +233,7 @@ Partial Public Class CSSharedFunctions
 
                     ' The column text is converted implicitly to Single. If no row matches, the
                     ' function returns "0". If several rows match, the last one wins.
-                    sngOverheadCost = tempDataRow("OverheadCost").ToString
+                    If tempDataRow("OverheadCost").ToString <> "" Then sngOverheadCost = tempDataRow("OverheadCost").ToString
 
                 Next
 
@@ -263,7 +263,7 @@ Partial Public Class CSSharedFunctions
 
                     ' The same rules apply as for overhead cost: "0" when not found, and the last
                     ' row wins.
-                    sngMaterialCost = tempDataRow("MaterialCost").ToString
+                    If tempDataRow("MaterialCost").ToString <> "" Then sngMaterialCost = tempDataRow("MaterialCost").ToString
 
                 Next
 
@@ -292,7 +292,7 @@ Partial Public Class CSSharedFunctions
                 For Each tempDataRow In tempDataTable.Rows
 
                     ' The same rules apply: "0" when not found, and the last row wins.
-                    sngLaborCost = tempDataRow("LaborCost").ToString
+                    If tempDataRow("LaborCost").ToString <> "" Then sngLaborCost = tempDataRow("LaborCost").ToString
 
                 Next
 
@@ -321,7 +321,7 @@ Partial Public Class CSSharedFunctions
                 For Each tempDataRow In tempDataTable.Rows
 
                     ' The same rules apply: "0" when not found, and the last row wins.
-                    sngResellPrice = tempDataRow("ResellPrice").ToString
+                    If tempDataRow("ResellPrice").ToString <> "" Then sngResellPrice = tempDataRow("ResellPrice").ToString
 
                 Next
 
@@ -350,7 +350,7 @@ Partial Public Class CSSharedFunctions
                 For Each tempDataRow In tempDataTable.Rows
 
                     ' The same rules apply: "0" when not found, and the last row wins.
-                    sngResell = tempDataRow("Resell").ToString
+                    If tempDataRow("Resell").ToString <> "" Then sngResell = tempDataRow("Resell").ToString
 
                 Next
 
