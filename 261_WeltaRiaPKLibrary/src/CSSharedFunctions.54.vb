@@ -136,7 +136,7 @@ Partial Public Class CSSharedFunctions
         If Not oDataTable Is Nothing AndAlso oDataTable.Rows.Count > 0 Then
             For Each row As DataRow In oDataTable.Rows
                 strProductName = row("NAME").ToString
-                iParent = row("PARENT")
+                iParent = If(IsDBNull(row("PARENT")), 0, CInt(row("PARENT")))
                 If strProductName = "Complementary Products" Then
                     Return True
                 Else
