@@ -165,7 +165,7 @@ Partial Public Class CSSharedFunctions
                         LSPanelType = "Least Active"
                     End If
                 End If
-            ElseIf sLSPanelType.Contains("S") Then
+            ElseIf sLSPanelType.Contains("STAT") Then
                 If sLSHinging = "S" And bCenterStat = False And Hinge <> "S" Then
                     LSPanelType1 = sPanelNumber & "/"
                     If LSPanelType1.Contains("/") AndAlso LSPanelType1.EndsWith("/") Then
