@@ -512,7 +512,7 @@ Partial Public Class CSSharedFunctions
                             Case "Sash Set"
                                 Select Case strProductionLine
                                     Case "Universal for Accent/Flush"
-                                        strLocationCode = "V850 Door Transom Sash Set Universal for Accent/Flush "
+                                        strLocationCode = "V850 Door Transom Sash Set Universal for Accent/Flush"
                                     Case "Accent Plus"
                                         strLocationCode = "V874 Door Transom Sash Set Accent Plus"
                                     Case "Accent 2.0"
