@@ -178,9 +178,8 @@ Partial Public Class CSSharedFunctions
                             ProSeqCode = "T730 EU Tilt-Slide patio door"
                         End If
                     ' Pane count picks single versus French door: one glass is a single door, two
-                    ' is a French door. Entrance Door matches this case, so it follows the same
-                    ' rules.
-                    Case "Swinging Door", "Entrance Door"
+                    ' is a French door.
+                    Case "Swinging Door"
 
                         Select Case oWindow.glass.Count
                             Case 1
