@@ -413,7 +413,7 @@ Partial Public Class CSSharedFunctions
                 End If
 
             Case "ReturnNumberPanels"
-                If oWindow.ParentWindowset IsNot Nothing Then
+                If oWindow IsNot Nothing AndAlso oWindow.ParentWindowset IsNot Nothing Then
                     If oWindow.ParentWindowset.LayoutQuestions("Number of Panels Wide") IsNot Nothing Then
                         ' CurrentFloatValue is held in a String here and converted back to Single
                         ' on return.
@@ -1244,6 +1244,7 @@ Partial Public Class CSSharedFunctions
                 ' Both sets are tried in the order RG, JK, MM, RH, JM, and the first library that
                 ' leaves element 3 True supplies the value. If none does, control drops to the
                 ' final Return 0.
+                If oWindow Is Nothing Then Exit Select
                 If oWindow.LibraryObject.Quote IsNot Nothing AndAlso oWindow.LibraryObject.Quote.PriceBook <> 8 Then
                     'When RG
                     NestedFunctionValue = oWindow.LibraryObject.RunPKLibraryClassFunction(1020, "TaldaNix_2020", "CustomValue", oParameters)
