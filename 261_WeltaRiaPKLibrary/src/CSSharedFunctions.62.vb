@@ -92,7 +92,7 @@ Partial Public Class CSSharedFunctions
             Dim blnPartNumber As Boolean
             Dim strPartNumber As String
             Dim Threshold As Single
-            Dim HighestThreshold As Single
+            Dim HighestThreshold As Single = 0
             Dim strReplacementItem As String
             Dim strSashMaterial As String
 
@@ -128,7 +128,6 @@ Partial Public Class CSSharedFunctions
                 End If
 
                 Threshold = 0
-                HighestThreshold = 0
 
                 ' The stand-alone part checks run in this order and the first match wins. Where
                 ' the item master has a code it is used, and the fixed code below applies only
@@ -218,6 +217,7 @@ Partial Public Class CSSharedFunctions
                             ElseIf blnVistaLuxeAL = True Then
                                 If blnExteriorDoor = True Or blnSlidingDoor = True Or blnLiftandSlide = True Then
                                     strExportCode = "7610.10.00.30|Aluminum Doors"
+                                    Threshold = 400
                                 Else
                                     strExportCode = "7610.10.00.10|Aluminum Windows"
                                     Threshold = 300
