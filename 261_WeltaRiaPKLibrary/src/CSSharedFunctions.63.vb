@@ -1159,8 +1159,8 @@ Partial Public Class CSSharedFunctions
                         ' this branch is tried first. So multi-point hardware or a "Screen"
                         ' type wins even when the push-out lock test would also match.
                         If strDoorHardware = "706 Casement Multi-Point" Or strScreenType = "Screen" Then
-                            sngReturnHeight = sngOSMWidth - 5.25
-                            sngReturnWidth = sngOSMHeight - 4.8125
+                            sngReturnHeight = sngOSMHeight - 5.25
+                            sngReturnWidth = sngOSMWidth - 4.8125
                         ElseIf strDoorHardware = "Single Point Pushout Locks" Or strScreenType = "Swinging Screen" Then
                             ' Example: 30 x 80 gives a swinging screen of 26.0625 x 75.65625
                             ' and an insect screen of 23.96875 x 73.5.
@@ -1175,7 +1175,7 @@ Partial Public Class CSSharedFunctions
                         ' The jamb depth text is converted to a number, which is compared
                         ' against 5.25 and 6 for Heritage sills.
                         Dim sngJambDepth As Single = CommonConstants.Frac2Num(strJambDepth)
-                        If strFrameThickness = "2 1/4"" then" Then
+                        If strFrameThickness = "2 1/4""" Then
                             sngJambDepth = sngJambDepth - 0.5
                         End If
                         ' Inswing width always loses 1.75. Height is set only for Ultra and
