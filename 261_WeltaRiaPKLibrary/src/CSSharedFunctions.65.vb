@@ -201,7 +201,7 @@ Partial Public Class CSSharedFunctions
             If ComponentPartProduct.Contains("Pocket Window") Then ProductType = "DoubleHung"
             '------------------------------------------------------------------------------------------------------------
             If Not SCREENType.Contains("Forgent") And (ProductType.Contains("Casement") Or ProductType.Contains("Awning")) Then 'M01
-                If ComponentPartProduct.Contains("Casement Crank Out") Then
+                If ComponentPartProduct.Contains("Casement Crank Out") And Not ComponentPartProduct.Contains("French Casement Crank Out") Then
                     ProductType = "Casement"
                     UnitModel = "Crank Out"
 
