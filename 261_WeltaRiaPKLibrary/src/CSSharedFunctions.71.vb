@@ -199,7 +199,7 @@ Partial Public Class CSSharedFunctions
                             sngGlassWeight = sngGlassArea * 2.44
                         End If
 
-                        If strPerformanceGrade.Contains("High Performance") = True And sngGlassWeight = 2.44 Then sngGlassWeight = 3.26
+                        If strPerformanceGrade.Contains("High Performance") = True And sngGlassWeight = CSng(sngGlassArea * 2.44) Then sngGlassWeight = sngGlassArea * 3.26
                     Else
                         ' The calculated PG rating is read only when the group, the question and
                         ' its string value all exist. Otherwise it stays 0, and the lowest-rating
@@ -645,7 +645,7 @@ Partial Public Class CSSharedFunctions
                         Else
                             sngGlassWeight = sngGlassArea * 2.44
                         End If
-                        If strPerformanceGrade.Contains("High Performance") = True And sngGlassWeight = 2.44 Then sngGlassWeight = 3.26
+                        If strPerformanceGrade.Contains("High Performance") = True And sngGlassWeight = CSng(sngGlassArea * 2.44) Then sngGlassWeight = sngGlassArea * 3.26
                     Else
                         Dim sngCalculatedPG As Single = 0
                         If oWindow.QuestionGroups("Performance") IsNot Nothing Then
@@ -955,7 +955,7 @@ Partial Public Class CSSharedFunctions
                         Return 0
                     Else
                         If strUnitModel = "Majesta" Then
-                            CalculateHungSashWeights = GeneralMath.Round(sngGlassWeight + sngBottomPanelSpacerWeight, 1, GeneralMath.RoundDirection.Down)
+                            Return GeneralMath.Round(sngGlassWeight + sngBottomPanelSpacerWeight, 1, GeneralMath.RoundDirection.Down)
                         Else
                             CalculateHungSashWeights = GeneralMath.Round(sngGlassWeight + sngBottomPanelSpacerWeight, 1, GeneralMath.RoundDirection.Up)
                         End If
