@@ -346,7 +346,7 @@ Partial Public Class CSSharedFunctions
                 If Not CallWidth.CurrentAnswer Is Nothing Then
                     strCallWidth = oWindow.Dimensions.Item("Call Width").CurrentAnswer.DisplayName
                 End If
-                If strCallWidth = "26" Or strCallWidth = "30" And ((Double_Hung Or DH_Transom) And Not Vinyl) Then
+                If (strCallWidth = "26" Or strCallWidth = "30") And ((Double_Hung Or DH_Transom) And Not Vinyl) Then
                     NewOPDW = NumberWide * 2
                 End If
 
@@ -436,7 +436,7 @@ Partial Public Class CSSharedFunctions
                 ElseIf Not Vinyl = True And DH_Transom Then
                     ' Only the height is rounded in inches before doubling. The width is used as
                     ' returned.
-                    Dim DHTMlight As Single = ((NextLargestROWidth + (MathHelpers.Round(NextLargestROHeight, 1, 2)) * 2)) / 12
+                    Dim DHTMlight As Single = ((NextLargestROWidth + MathHelpers.Round(NextLargestROHeight, 1, 2)) * 2) / 12
                     Return DHTMlight
                 End If
                 ' Each side is converted to feet and rounded to 0.01 before it is doubled. For
