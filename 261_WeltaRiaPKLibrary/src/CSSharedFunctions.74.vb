@@ -312,9 +312,11 @@ Partial Public Class CSSharedFunctions
 
         oGlassSubAssemblyList = GetGlassSubAssemblies(oWindow)
         ' The first glass sub-assembly's width and height drive the hung and slider rules below.
-        ' The list is indexed with no count check, so it must hold at least one entry.
-        fltWidth = oGlassSubAssemblyList(0).Width
-        fltHeight = oGlassSubAssemblyList(0).Height
+        ' If the list is empty, both stay at 0.
+        If oGlassSubAssemblyList.Count > 0 Then
+            fltWidth = oGlassSubAssemblyList(0).Width
+            fltHeight = oGlassSubAssemblyList(0).Height
+        End If
 
 
         ' Sterling and XL Sterling always get 1 lock whatever the type or size.
