@@ -603,6 +603,12 @@ Partial Public Class CSSharedFunctions
             Dim oInswingWinList As New WindowList 'Contains inswing units
             Dim oStandardJambWinList As New WindowList 'Contains units with a standard jamb
             Dim bHasDoor As Boolean = False
+            For Each oDoorWin As AWindow In oSMG.WIDs
+                If CC_IsDoor(oDoorWin) Then
+                    bHasDoor = True
+                    Exit For
+                End If
+            Next oDoorWin
             For Each oWin As AWindow In oSMG.WIDs
                 Dim bIsExtDoor As Boolean = CC_IsExteriorDoor(oWin)
                 Dim bIsDoorTransom As Boolean = CC_IsSwingingDoorTransom(oWin)
