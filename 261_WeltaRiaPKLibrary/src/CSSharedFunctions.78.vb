@@ -1003,7 +1003,7 @@ Partial Public Class CSSharedFunctions
                             ' The same straight Top segment filter applies at this end. The
                             ' end landing moves to the larger X of the pair.
                             For Each oKneeWallRine As CompSegment In dictWideKneeWallCompSegs(oBottomRightWindow)
-                                If oKneeWallRine.Orientation = Orientation.Top AndAlso oKneeWallRine.ISRadius = 0 AndAlso oKneeWallRine.StartPoint.Y = oKneeWallRine.EndPoint.Y Then
+                                If oKneeWallRine.Orientation = Orientation.Top AndAlso oKneeWallRine.ISRadius = 0 AndAlso CommonConstants.SinglesAreEqual(oKneeWallRine.StartPoint.Y, oKneeWallRine.EndPoint.Y) Then
                                     For Each oRine As CompSegment In dictWideKneeWallCompSegs(oTopRightWindow)
                                         If oRine.Orientation = Orientation.Left Then
                                             'skip this one if there is no extension because the windows etc. are all aligned horizontally or because the kneewall
