@@ -134,10 +134,10 @@ Partial Public Class CSSharedFunctions
         Dim strGlassWholeThickness As String = GetQuestionCurrentBackEndValue(oParentWindow, "Glass", "Glass Thickness", True)
         Dim strGlassFractionalThickness As String = GetQuestionCurrentBackEndValue(oParentWindow, "Glass", "Fractional Glass Thickness", True)
 
-        ' Triple glass counts as 1-1/4 unless the unit already qualifies as 1-3/8, 7/8 or
-        ' 1-1/8. Not binds tighter than Or, so a 1-7/16 match is joined to the whole negated
-        ' group. That means Triple plus 1-7/16 also returns True.
-        If strGlassWholeThickness IsNot Nothing AndAlso strGlassWholeThickness <> "" AndAlso strGlassWholeThickness.Contains("Triple") AndAlso (Not (CC_Is138Thick(oParentWindow) Or CC_Is78Thick(oParentWindow) Or CC_Is118Thick(oParentWindow)) Or CC_Is1716Thick(oParentWindow)) Then
+        ' Triple glass counts as 1-1/4 unless the unit already qualifies as 1-3/8, 7/8,
+        ' 1-1/8 or 1-7/16. All four checks sit inside the negated group, so Triple plus
+        ' 1-7/16 returns False here.
+        If strGlassWholeThickness IsNot Nothing AndAlso strGlassWholeThickness <> "" AndAlso strGlassWholeThickness.Contains("Triple") AndAlso (Not (CC_Is138Thick(oParentWindow) Or CC_Is78Thick(oParentWindow) Or CC_Is118Thick(oParentWindow) Or CC_Is1716Thick(oParentWindow))) Then
             Return True
         End If
         ' Otherwise only an exact 1 1/4 fractional answer qualifies.
@@ -491,7 +491,7 @@ Partial Public Class CSSharedFunctions
         End While
         ' IsComplementaryProducts is checked first. The VistaLuxe transom rule below is only
         ' reached when it returns False.
-        If IsComplementaryProducts(oParentWindow, oParentWindow.ParentWindowset.TreeID) Then
+        If oParentWindow.ParentWindowset IsNot Nothing AndAlso IsComplementaryProducts(oParentWindow, oParentWindow.ParentWindowset.TreeID) Then
             Return True
         Else
             If CC_IsVistaLuxe(oParentWindow) Then
