@@ -253,8 +253,8 @@ Partial Public Class CSSharedFunctions
                 sQOriginalBackendName = oQuestion.BackendName
                 If (oQuestion.Visible = True) Then
                     bIsForgent = CC_IsForgent(oWindow)
-                    bIsFSCExteriorDoor = CC_IsFSCSlidingDoor(oWindow)
-                    bIsFSCSlidingDoor = CC_IsFSCSlidingDoorTransom(oWindow)
+                    bIsFSCExteriorDoor = CC_IsFSCExteriorDoor(oWindow)
+                    bIsFSCSlidingDoor = CC_IsFSCSlidingDoor(oWindow) Or CC_IsFSCSlidingDoorTransom(oWindow)
                     ' String.Contains is ordinal and case-sensitive, so only series names
                     ' containing Teutonic spelled with exactly this capitalisation count.
                     bIsTeutonic = (oWindow.SeriesName.Contains("Teutonic"))
@@ -263,8 +263,9 @@ Partial Public Class CSSharedFunctions
                     ' (bIsTeutonic And (...)). Every visible window for which CC_IsForgent holds
                     ' gets the Exterior Casing/Accessories label. A window whose series contains
                     ' the Teutonic literal gets it only when one of the two FSC checks holds. Note
-                    ' that bIsFSCExteriorDoor holds the CC_IsFSCSlidingDoor result and
-                    ' bIsFSCSlidingDoor holds the CC_IsFSCSlidingDoorTransom result.
+                    ' that bIsFSCExteriorDoor holds the CC_IsFSCExteriorDoor result and
+                    ' bIsFSCSlidingDoor holds the CC_IsFSCSlidingDoor or
+                    ' CC_IsFSCSlidingDoorTransom result.
                     If bIsForgent Or bIsTeutonic And (bIsFSCExteriorDoor Or bIsFSCSlidingDoor) Then
                         sQOriginalBackendName = "Exterior Casing/Accessories Color"
                     End If
@@ -2888,6 +2889,7 @@ Partial Public Class CSSharedFunctions
                                 ' Every answer in the list is relabeled, not only the current one,
                                 ' so the whole drop-down shows code and name together.
                                 For Each oSashAnswer As Answer In oQChanged.Answers
+                                    sSashDisplayName = ""
                                     ' When the current Component Profile value is Nothing, the
                                     ' profile lookup is skipped for every answer, but the relabel
                                     ' below still runs.
