@@ -261,9 +261,9 @@ Partial Public Class CSSharedFunctions
             Next
 
             ' The wrapping questions run once, after the window loop, and are read only from the
-            ' parent wrapping of the first window. The check below skips them when that wrapping
-            ' is Nothing.
-            Dim oWrap As AVSAWrapping = oCommon.Windows(0).ParentWrapping
+            ' parent wrapping of the first window. The check below skips them when the quote has
+            ' no windows or that wrapping is Nothing.
+            Dim oWrap As AVSAWrapping = If(oCommon.Windows.Count > 0, oCommon.Windows(0).ParentWrapping, Nothing)
             If oWrap IsNot Nothing Then
                 ' Only the dollar hint here, unlike the trim add-ons below, which also get the
                 ' per-unit hint.
