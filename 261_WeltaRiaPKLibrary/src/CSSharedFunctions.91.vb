@@ -120,21 +120,25 @@ Partial Public Class CSSharedFunctions
             End If
             ' The method must be set before GetRequestStream, which throws for a GET request.
             request.Method = Method
-            Dim dataStream As Stream = request.GetRequestStream()
-            dataStream.Write(rqBody, 0, rqBody.Length)
-            dataStream.Close()
+            Using dataStream As Stream = request.GetRequestStream()
+                dataStream.Write(rqBody, 0, rqBody.Length)
+                dataStream.Close()
+            End Using
         End If
 
         'Receive the response from the server
-        Dim response As System.Net.HttpWebResponse = request.GetResponse()
-        Dim dataStreamResponse As Stream = response.GetResponseStream()
-        ' The reader decodes as UTF-8 unless the body starts with a byte order mark. The charset
-        ' in the response header is not consulted.
-        Dim reader As New System.IO.StreamReader(dataStreamResponse)
-
-        Dim responseFromServer As String = reader.ReadToEnd()
-        reader.Close()
-        dataStreamResponse.Close()
+        Dim responseFromServer As String
+        Using response As System.Net.HttpWebResponse = request.GetResponse()
+            Using dataStreamResponse As Stream = response.GetResponseStream()
+                ' The reader decodes as UTF-8 unless the body starts with a byte order mark. The charset
+                ' in the response header is not consulted.
+                Using reader As New System.IO.StreamReader(dataStreamResponse)
+                    responseFromServer = reader.ReadToEnd()
+                    reader.Close()
+                    dataStreamResponse.Close()
+                End Using
+            End Using
+        End Using
 
         Return responseFromServer
     End Function
