@@ -264,7 +264,7 @@ Partial Public Class CSSharedFunctions
             dbData.Merge(dbSet.Tables(0))
         End If
         If dbData.PrimaryKey.Count = 0 Then
-            dbData.PrimaryKey = {dbData.Columns("WarehouseID")}
+            dbData.PrimaryKey = {dbData.Columns("ItemMasterID"), dbData.Columns("BranchID"), dbData.Columns("VendorID"), dbData.Columns("WarehouseID")}
         End If
         dbData.ExtendedProperties("StaleHorizon") = staleHorizon
         If Not MilenixExternalDataSets.Tables.Contains(dbDataName) Then
