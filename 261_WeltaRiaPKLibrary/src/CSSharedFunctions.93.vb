@@ -200,7 +200,7 @@ Partial Public Class CSSharedFunctions
             Dim columnsList() As String = {"Code", "Length", "Purchase", "MilenixInventoryMethod"}
             ' The length filter runs in memory after the query. With a minimum of 96, lengths 96
             ' and 120 are kept and 95.5 is dropped. Rows come back shortest first.
-            Dim criteria As String = String.Format("Length >= {0}", minLength)
+            Dim criteria As String = String.Format(System.Globalization.CultureInfo.InvariantCulture, "Length >= {0}", minLength)
             Dim sort = "Length"
             Dim dv As New DataView(temp, criteria, sort, DataViewRowState.CurrentRows)
             Return dv.ToTable("Results", False, columnsList)
@@ -367,7 +367,7 @@ Partial Public Class CSSharedFunctions
             columnsList = {"Code", "Description", "Part Length", "Allocate Percentage", "Tenon Type", "Manufacturing Process"}
             ' Lengths are allowed 0.009 below the minimum, so a minimum of 36 keeps parts of
             ' 35.991 and longer. Results are shortest first.
-            criteria = String.Format("[Interior Species] = '{0}' AND [Exterior Species] = '{1}' AND [Part Length] >= {2}", intSpecies, extSpecies, minLength - tolerance)
+            criteria = String.Format(System.Globalization.CultureInfo.InvariantCulture, "[Interior Species] = '{0}' AND [Exterior Species] = '{1}' AND [Part Length] >= {2}", Replace(intSpecies, "'", "''"), Replace(extSpecies, "'", "''"), minLength - tolerance)
             sort = "[Part Length] ASC"
             dv = New DataView(dt, criteria, sort, DataViewRowState.CurrentRows)
             Return dv.ToTable("Results", False, columnsList)
