@@ -208,10 +208,10 @@ Partial Public Class CSSharedFunctions
                     ' A non-numeric MaximumRemoval leaves the tolerance at 0.
                     If IsNumeric(dtThickness.Rows(0)("MaximumRemoval")) Then widthTolerance = CSng(dtThickness.Rows(0)("MaximumRemoval"))
                     If IsNumeric(dtThickness.Rows(0)("MinimumSize")) Then
-                        ' A profile's MaximumRemoval tolerance is dropped when the requested width
-                        ' is below its MinimumSize. The same widthTolerance widens the thickness
+                        ' A profile's MaximumRemoval tolerance is dropped when a width is requested
+                        ' and it is below its MinimumSize. The same widthTolerance widens the thickness
                         ' range, so this reset also tightens the thickness match.
-                        If minWidth < CSng(dtThickness.Rows(0)("MinimumSize")) Then widthTolerance = 0
+                        If minWidth > 0 AndAlso minWidth < CSng(dtThickness.Rows(0)("MinimumSize")) Then widthTolerance = 0
                     End If
                 End If
             End If
@@ -220,18 +220,18 @@ Partial Public Class CSSharedFunctions
             FieldNames = {"Code", "Description", "Purchase", "Manufactured", "Part Length", "Allocate Percentage", "Part Width", "Part Thickness", "MilenixInventoryMethod", "Tenon Type", "Manufacturing Process"}
             ' With no width or thickness given, only species and minimum length filter the parts.
             If minWidth <= 0 And minThickness <= 0 Then
-                WhereClause = String.Format("[Interior Species] = '{0}' AND [Exterior Species] = '{1}' AND [Part Length] >= {2}", Replace(intSpecies, "'", "''"), Replace(extSpecies, "'", "''"), minLength)
+                WhereClause = String.Format(System.Globalization.CultureInfo.InvariantCulture, "[Interior Species] = '{0}' AND [Exterior Species] = '{1}' AND [Part Length] >= {2}", Replace(intSpecies, "'", "''"), Replace(extSpecies, "'", "''"), minLength)
             Else
                 ' Width and thickness each get a range from the requested size minus epsilon to
                 ' the size plus epsilon plus the profile tolerance. Length has only a lower bound.
                 If minWidth > 0 And minThickness > 0 Then
-                    WhereClause = String.Format("[Interior Species] = '{0}' AND [Exterior Species] = '{1}' AND [Part Length] >= {2} AND [Part Width] >= {3} AND [Part Width] <= {4}  AND [Part Thickness] >= {5} AND [Part Thickness] <= {6}", Replace(intSpecies, "'", "''"), Replace(extSpecies, "'", "''"), minLength - epsilon, _
+                    WhereClause = String.Format(System.Globalization.CultureInfo.InvariantCulture, "[Interior Species] = '{0}' AND [Exterior Species] = '{1}' AND [Part Length] >= {2} AND [Part Width] >= {3} AND [Part Width] <= {4}  AND [Part Thickness] >= {5} AND [Part Thickness] <= {6}", Replace(intSpecies, "'", "''"), Replace(extSpecies, "'", "''"), minLength - epsilon, _
                                                minWidth - epsilon, minWidth + epsilon + widthTolerance, minThickness - epsilon, minThickness + epsilon + widthTolerance)
                 ElseIf minWidth > 0 Then
-                    WhereClause = String.Format("[Interior Species] = '{0}' AND [Exterior Species] = '{1}' AND [Part Length] >= {2} AND [Part Width] >= {3} AND [Part Width] <= {4}", Replace(intSpecies, "'", "''"), Replace(extSpecies, "'", "''"), minLength - epsilon, _
+                    WhereClause = String.Format(System.Globalization.CultureInfo.InvariantCulture, "[Interior Species] = '{0}' AND [Exterior Species] = '{1}' AND [Part Length] >= {2} AND [Part Width] >= {3} AND [Part Width] <= {4}", Replace(intSpecies, "'", "''"), Replace(extSpecies, "'", "''"), minLength - epsilon, _
                                                minWidth - epsilon, minWidth + epsilon + widthTolerance)
                 ElseIf minThickness > 0 Then
-                    WhereClause = String.Format("[Interior Species] = '{0}' AND [Exterior Species] = '{1}' AND [Part Length] >= {2} AND [Part Thickness] >= {3} AND [Part Thickness] <= {4}", Replace(intSpecies, "'", "''"), Replace(extSpecies, "'", "''"), minLength - epsilon, _
+                    WhereClause = String.Format(System.Globalization.CultureInfo.InvariantCulture, "[Interior Species] = '{0}' AND [Exterior Species] = '{1}' AND [Part Length] >= {2} AND [Part Thickness] >= {3} AND [Part Thickness] <= {4}", Replace(intSpecies, "'", "''"), Replace(extSpecies, "'", "''"), minLength - epsilon, _
                                                minThickness - epsilon, minThickness + epsilon + widthTolerance)
                 End If
             End If
@@ -349,7 +349,7 @@ Partial Public Class CSSharedFunctions
             FieldNames = {"Code", "Nominal Thickness", "Actual Thickness", "Width", "Grade"}
             ' These limits are plain minimums with no epsilon or tolerance, unlike the
             ' finished-part lookup. Grade is compared as a number.
-            WhereClause = String.Format("Species = '{0}' AND [Actual Thickness] >= {1} AND Width >= {2} AND Grade >= {3}", Replace(species, "'", "''"), minThickness, minWidth, minGrade)
+            WhereClause = String.Format(System.Globalization.CultureInfo.InvariantCulture, "Species = '{0}' AND [Actual Thickness] >= {1} AND Width >= {2} AND Grade >= {3}", Replace(species, "'", "''"), minThickness, minWidth, minGrade)
             ' Narrowest stock comes first, then the thinnest within each width.
             SortCol = "Width, [Actual Thickness]"
             dbView = New DataView(dbdtParts, WhereClause, SortCol, DataViewRowState.CurrentRows)
