@@ -149,9 +149,9 @@ Partial Public Class CSSharedFunctions
             If maxThickness > 0 And maxWidth > 0 Then
                 ' Keeps only items whose Grade is at most minGrade, with width and thickness
                 ' limits inclusive at both ends.
-                RowFilter = String.Format("Species = '{0}' AND Class = '{1}' AND [Part Length] >= {2} AND Width >= {3} AND Width <= {4} AND Grade <= {5} AND Thickness >= {6} AND Thickness <= {7}", species, className, minLength, minWidth, maxWidth, minGrade, minThickness, maxThickness)
+                RowFilter = String.Format(System.Globalization.CultureInfo.InvariantCulture, "Species = '{0}' AND Class = '{1}' AND [Part Length] >= {2} AND Width >= {3} AND Width <= {4} AND Grade <= {5} AND Thickness >= {6} AND Thickness <= {7}", Replace(species, "'", "''"), Replace(className, "'", "''"), minLength, minWidth, maxWidth, minGrade, minThickness, maxThickness)
             Else
-                RowFilter = String.Format("Species = '{0}' AND Class = '{1}' AND [Part Length] >= {2} AND Width >= {3} AND Grade <= {4} AND Thickness >= {5}", species, className, minLength, minWidth, minGrade, minThickness)
+                RowFilter = String.Format(System.Globalization.CultureInfo.InvariantCulture, "Species = '{0}' AND Class = '{1}' AND [Part Length] >= {2} AND Width >= {3} AND Grade <= {4} AND Thickness >= {5}", Replace(species, "'", "''"), Replace(className, "'", "''"), minLength, minWidth, minGrade, minThickness)
             End If
 
             ' Thinnest first, then narrowest, then shortest. Among otherwise equal items the
@@ -279,7 +279,7 @@ Partial Public Class CSSharedFunctions
 
             ' Length and width have minimums only. The empty sort key leaves the rows in the
             ' order the query returned them.
-            RowFilter = String.Format("[Cutstock Template] = '{0}' AND [Interior Species] = '{1}' AND [Exterior Species] = '{2}' AND [Part Length] >= {3} AND [Part Width] >= {4}", cutstockTemplate, intSpecies, extSpecies, minLength, minWidth)
+            RowFilter = String.Format(System.Globalization.CultureInfo.InvariantCulture, "[Cutstock Template] = '{0}' AND [Interior Species] = '{1}' AND [Exterior Species] = '{2}' AND [Part Length] >= {3} AND [Part Width] >= {4}", Replace(cutstockTemplate, "'", "''"), Replace(intSpecies, "'", "''"), Replace(extSpecies, "'", "''"), minLength, minWidth)
             SortKey = ""
             MyDataView = New DataView(constantItemMastersTable, RowFilter, SortKey, DataViewRowState.CurrentRows)
             BOM_GetWoodPartBlank = MyDataView.ToTable("Results", False, DBFields)
@@ -463,9 +463,9 @@ Partial Public Class CSSharedFunctions
             If maxLength > 0 Then
                 ' Both bounds are widened by QOH, e.g. minLength 36 and maxLength 48 keep
                 ' lengths from about 35.991 to 48.009.
-                RowFilter = String.Format("Length >= {0} AND Length <= {1}", minLength - QOH, maxLength + QOH)
+                RowFilter = String.Format(System.Globalization.CultureInfo.InvariantCulture, "Length >= {0} AND Length <= {1}", minLength - QOH, maxLength + QOH)
             Else
-                RowFilter = String.Format("Length >= {0}", minLength - QOH)
+                RowFilter = String.Format(System.Globalization.CultureInfo.InvariantCulture, "Length >= {0}", minLength - QOH)
             End If
             ' Ascending, so the shortest qualifying part comes first.
             OrderByClause = "Length"
