@@ -646,14 +646,15 @@ Partial Public Class CSSharedFunctions
             strSQLbldr.Append(" JOIN Milenix_ItemLocations IL")
             strSQLbldr.Append(" ON IM.ID = IL.ItemMasterID")
             strSQLbldr.Append(" JOIN Milenix_VendorPartLocations VPL")
-            ' Vendor part rows are joined on the item only, so VPL.BranchID is whatever is stored
-            ' there and is not tied to the default location's branch.
-            strSQLbldr.Append(" ON VPL.ItemMasterID = IM.ID")
+            ' Vendor part rows are joined on the item and on the location's branch, so VPL.BranchID
+            ' is the default location's branch.
+            strSQLbldr.Append(" ON VPL.ItemMasterID = IM.ID AND VPL.BranchID = IL.BranchID")
             strSQLbldr.Append(String.Format(" WHERE IM.Code = '{0}'", Replace(code, "'", "''")))
 
             If oLibrary.DataAccess.DataAccessSQLConnectionType = 1 Then
                 ' A null DefaultLocation counts as 0, so only locations flagged 1 qualify. Each
-                ' flagged location pairs with every vendor row before TOP or LIMIT keeps one.
+                ' flagged location pairs with every vendor row at its branch before TOP or LIMIT
+                ' keeps one.
                 strSQLbldr.Append(" AND IFNULL(IL.DefaultLocation, 0) = 1")
 
             Else
