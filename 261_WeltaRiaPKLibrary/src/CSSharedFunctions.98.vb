@@ -97,6 +97,7 @@ Partial Public Class CSSharedFunctions
             For i As Integer = dtTemp.Rows.Count - 1 To 0 Step -1
                 ' Any failure while testing a row, including invalid XML in MultiLevelBOM,
                 ' removes that row instead of failing the whole call.
+                Dim bFetchingCost As Boolean = False
                 Try
                     'Load in an XML document with the instructions in it
                     Dim oBomDoc As New Xml.XmlDocument
@@ -143,6 +144,7 @@ Partial Public Class CSSharedFunctions
                             ' comes back first. With none, MaterialCost is used instead.
                             If Not IsDBNull(dtTemp.Rows(i)("ID")) Then
                                 ' Get the base cost from the item's vendor part locations
+                                bFetchingCost = True
                                 sbSQL = New StringBuilder
                                 sbSQL.Append(" SELECT BaseCost")
                                 sbSQL.Append(" FROM Milenix_VendorPartLocations")
@@ -165,6 +167,7 @@ Partial Public Class CSSharedFunctions
                         Continue For
                     End If
                 Catch ex As Exception
+                    If bFetchingCost Then Throw
                     'Code has to be defined as a node in the bom to match
                     'We can assume that if it is not defined in the BOM, then there is no match
                     dtTemp.Rows.RemoveAt(i)
@@ -252,7 +255,7 @@ Partial Public Class CSSharedFunctions
             sbSQL.Append(" FROM Milenix_SP_WoodParts_FinishedPartTemplates")
             ' Profile is matched with LIKE, so % and _ in it act as wildcards. Only templates
             ' at least as wide as PartWidth are fetched.
-            sbSQL.Append(String.Format(" WHERE MaxPartWidth >= {0} AND (LegacyProfileNumber LIKE '{1}' OR FinishedPartProfile LIKE '{2}')", PartWidth, If(Profile, "").Replace("'", "''"), If(Profile, "").Replace("'", "''")))
+            sbSQL.Append(String.Format(System.Globalization.CultureInfo.InvariantCulture, " WHERE MaxPartWidth >= {0} AND (LegacyProfileNumber LIKE '{1}' OR FinishedPartProfile LIKE '{2}')", PartWidth, If(Profile, "").Replace("'", "''"), If(Profile, "").Replace("'", "''")))
 
             Dim dsResult As DataTable = Nothing
             FillAttributeDataset(sbSQL.ToString, dsResult, oLibrary)
@@ -263,9 +266,9 @@ Partial Public Class CSSharedFunctions
                                                       , "OverallCutstockWidth", "LeadtimeCutting", "SpeciesOrientation", "CutstockWidthAddon", "MaxPartWidth", "SubstituteSpecies" _
                                                       , "MouldAsBLANK", "BlankProfile", "BlankCutstockTemplate", "BlankCNC", "SeparateByOrientation", "Treated", "Primed", "Visibility", "PairOnTenoner", "MaximumLength", "MaximumGrade"}
             ' Templates matched by LegacyProfileNumber take priority; FinishedPartProfile
-            ' matches are used only when there are none. This filter puts Profile in
-            ' unescaped, so it must not contain an apostrophe.
-            Dim myDataView As DataView = New DataView(dsResult, String.Format("LegacyProfileNumber LIKE '{0}'", Profile), "", DataViewRowState.CurrentRows)
+            ' matches are used only when there are none. Apostrophes in Profile are doubled
+            ' so the filter stays parsable.
+            Dim myDataView As DataView = New DataView(dsResult, String.Format("LegacyProfileNumber LIKE '{0}'", If(Profile, "").Replace("'", "''")), "", DataViewRowState.CurrentRows)
             Dim Results As DataTable = myDataView.ToTable("Temp", False, arColumns)
             If Results.Rows.Count > 0 Then
                 For Each Row As DataRow In Results.Rows
@@ -275,7 +278,7 @@ Partial Public Class CSSharedFunctions
                     Row("TemplateName") = String.Format("{0} {1} ({2})", Profile, Row("PartType"), Row("ManufacturingProcess"))
                 Next
             Else
-                myDataView = New DataView(dsResult, String.Format("FinishedPartProfile LIKE '{0}'", Profile), "", DataViewRowState.CurrentRows)
+                myDataView = New DataView(dsResult, String.Format("FinishedPartProfile LIKE '{0}'", If(Profile, "").Replace("'", "''")), "", DataViewRowState.CurrentRows)
                 Results = myDataView.ToTable("Temp", False, arColumns)
             End If
 
