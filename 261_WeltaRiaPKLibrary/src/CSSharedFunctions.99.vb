@@ -164,7 +164,7 @@ Partial Public Class CSSharedFunctions
                 "Instruction"}
 
             'Sort table
-            Dim dvResults As New DataView(dtResults, String.Format("Profile = '{0}'", Profile), "Sequence", DataViewRowState.CurrentRows)
+            Dim dvResults As New DataView(dtResults, String.Format("Profile = '{0}'", If(Profile, "").Replace("'", "''")), "Sequence", DataViewRowState.CurrentRows)
             ' This keeps only rows whose converted Profile equals the argument, ordered by
             ' Sequence.
             Return dvResults.ToTable("Results", False, sColumnOrder)
@@ -265,7 +265,7 @@ Partial Public Class CSSharedFunctions
                     ' Matching uses vendor and length only, not profile. It relies on both queries
                     ' being filtered by the same Profile text. Rows with no length format as empty
                     ' text here.
-                    Dim iMatches() As DataRow = dtExtrusionMillParts.Select(String.Format("PreferredMillVendor = '{0}' AND VendorAvailableLength = '{1}'", dtExtrusionTemplatesWithoutMultiChoice.Rows(i)("PreferredMillVendor"), dtExtrusionTemplatesWithoutMultiChoice.Rows(i)("VendorAvailableLength")))
+                    Dim iMatches() As DataRow = dtExtrusionMillParts.Select(String.Format("PreferredMillVendor = '{0}' AND VendorAvailableLength = '{1}'", dtExtrusionTemplatesWithoutMultiChoice.Rows(i)("PreferredMillVendor").ToString.Replace("'", "''"), dtExtrusionTemplatesWithoutMultiChoice.Rows(i)("VendorAvailableLength").ToString.Replace("'", "''")))
                     ' A part number is set only on exactly one match. No match, or several
                     ' matches, leaves Part Number empty rather than picking one.
                     If iMatches.Count = 1 Then dtExtrusionTemplatesWithoutMultiChoice.Rows(i)("PartNumber") = iMatches(0)("PartNumber")
@@ -478,7 +478,7 @@ Partial Public Class CSSharedFunctions
             sb.Append(" FROM Milenix_SP_WoodParts_SlidingDoorTenoning")
             ' This keeps only stations whose limit is at least the requested width. For 3.5, rows
             ' with MaxPartWidth 4 or 6 stay and 3 is dropped.
-            sb.Append(" WHERE MaxPartWidth >= " & sMaxPartWidth)
+            sb.Append(" WHERE MaxPartWidth >= " & sMaxPartWidth.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
             'Fill dataset
             Dim dt As DataTable = Nothing
@@ -511,7 +511,7 @@ Partial Public Class CSSharedFunctions
 
 
             'Sort table
-            Dim dvResults As New DataView(dtResults, String.Format("[Profile Number] = '{0}'", Profile), "Max Part Width", DataViewRowState.CurrentRows)
+            Dim dvResults As New DataView(dtResults, String.Format("[Profile Number] = '{0}'", If(Profile, "").Replace("'", "''")), "Max Part Width", DataViewRowState.CurrentRows)
             ' Profile Number is left out of the output because every remaining row shares it. Rows
             ' are ordered by Max Part Width, ascending.
             Return dvResults.ToTable("Results", False, sColumnOrder)
