@@ -201,7 +201,7 @@ Partial Public Class CSSharedFunctions
             Dim strColorCodeCustom_Int_Component4 As String = GetSpeciesFinishColorDescription_GetCustomFreeText(grpSpeciesFinishColor, "4th Custom Interior Milenix Color Code").ToUpper
             Dim strColorCodeCustom_Int_Component5 As String = GetSpeciesFinishColorDescription_GetCustomFreeText(grpSpeciesFinishColor, "5th Custom Interior Milenix Color Code").ToUpper
 
-            Dim blnDisplayGrilleGroup As Boolean = True
+            Dim blnDisplayGrilleGroup As Boolean = False
 
             If Not MyUnit.Grilleapp Is Nothing Then
                 If Not MyUnit.Grilleapp.GAI = 0 Then
@@ -757,7 +757,7 @@ Partial Public Class CSSharedFunctions
                                             strPrintCoatingCustomColor = strColorCustom_ExtCoating
                                         Else
                                             PrintColor = strColorCustom_Ext_BasicColor_EndCap_SpanSashBarColor
-                                            PrintColorCode = strColorCodeCustom_Frame
+                                            PrintColorCode = strColorCodeCustom_Sash
                                         End If
                                     Case "1st Custom Color"
                                         PrintFinishColor = "Custom"
@@ -892,7 +892,7 @@ Partial Public Class CSSharedFunctions
                             ' become EPOXY PRIMER with the color cleared.
                             If PrintFinish = "Polyester" Or PrintFinish = "K-Kron2" Then
                                 PrintFinish = "70% Fluoropolymer"
-                            ElseIf PrintFinish.Contains("Primed") Or PrintFinish = "Unfinished" Or PrintFinish = "Double Coat Clear" Or PrintFinish = "Stained with Double Coat Sealer" Then
+                            ElseIf PrintFinish.Contains("Primed") Or PrintFinish = "Unfinished" Or PrintFinish = "Double Coat Clear" Or PrintFinish = "Stain with Double Coat Sealer" Then
                                 PrintFinish = "EPOXY PRIMER"
                                 PrintFinishColor = ""
                             End If
@@ -1078,7 +1078,7 @@ Partial Public Class CSSharedFunctions
 
                             If (blnIsWoodWrapScreen = True) Then
                                 PrintSpecies = Trim(Replace(strIncludeScreen, "Wrap", ""))
-                                PrintSpecies = Trim(Replace(strIncludeScreen, "Screen", ""))
+                                PrintSpecies = Trim(Replace(PrintSpecies, "Screen", ""))
                             ElseIf strScreenSpecies <> "" Then
                                 PrintSpecies = strScreenSpecies
                             Else
@@ -1818,7 +1818,7 @@ Partial Public Class CSSharedFunctions
                                     ' primed finish becomes EPOXY PRIMER even when the wood
                                     ' exterior bar answer is "No".
                                     If PrintFinish.Contains("Primed") Or PrintFinish = "Unfinished" And strWoodExtBar <> "No" Or _
-                                        PrintFinish = "Double Coat Clear" Or PrintFinish = "Stained with Double Coat Sealer" Then
+                                        PrintFinish = "Double Coat Clear" Or PrintFinish = "Stain with Double Coat Sealer" Then
                                         PrintFinish = "EPOXY PRIMER"
                                         ' The color is cleared so that the end of the function
                                         ' looks up code and abbreviation by the finish name "EPOXY
@@ -2025,6 +2025,8 @@ Partial Public Class CSSharedFunctions
                                     Select Case strFromDefaultAllSpeciesOrSurface
                                         Case "Leave All Pine"
                                             strExteriorPrint_Species = "Pine"
+                                        Case "Leave All Mahogany"
+                                            strExteriorPrint_Species = "Mahogany"
                                         Case "Visible Interior"
                                             strExteriorPrint_Species = "Pine"
                                         Case "Visible Interior and Exterior"
