@@ -443,7 +443,7 @@ Partial Public Class GrilleRatingScript
                    End If
                Next
            End If
-           If Not SourceWindow.ParentWindowset.Dimensions Is Nothing Then
+           If Not SourceWindow.ParentWindowset Is Nothing AndAlso Not SourceWindow.ParentWindowset.Dimensions Is Nothing Then
                For i = 0 To SourceWindow.ParentWindowset.Dimensions.Count - 1
                    If Not SourceWindow.ParentWindowset.Dimensions(i) Is Nothing Then
                        SourceWindow.ParentWindowset.Dimensions(i).Visible = False
