@@ -101,8 +101,8 @@ Partial Public Class GrilleRatingScript
                                         ' Units stacked over an inswing door are split evenly over
                                         ' the door width less 0.25. Lower width 72 with 2 new
                                         ' windows gives 71.75 / 2 = 35.875 each. The StartX shift
-                                        ' further down sits inside this loop, so it is applied
-                                        ' once per new window: (72 - 35.875) / 2 = 18.0625, added
+                                        ' further down sits inside this loop, so each new window
+                                        ' adds its share: (72 - 71.75) / 2 / 2 = 0.0625, added
                                         ' twice here.
                                         Dim sngNewWidth As Single = CSng((Params.LowerWindowset.Width - 0.25) / Params.NewWindowSet.Windows.Count)
                                         Dim oD As Dimension = Params.NewWindowSet.Windows(lC).Dimensions.Item("Call Width")
@@ -128,7 +128,7 @@ Partial Public Class GrilleRatingScript
                                             Next
 
                                             'MOVE START X
-                                            Params.NewWindowSet.StartX += CSng((Params.LowerWindowset.Width - sngNewWidth) / 2)
+                                            Params.NewWindowSet.StartX += CSng((Params.LowerWindowset.Width - sngNewWidth * Params.NewWindowSet.Windows.Count) / 2 / Params.NewWindowSet.Windows.Count)
                                         End If
                                     End If
                                 End If
@@ -152,8 +152,8 @@ Partial Public Class GrilleRatingScript
                                 If CSSharedFunctions.GetQuestionCurrentBackEndValue(Params.UpperWindowset.Windows(0), "Unit", "Operation", True) = "Inswing" Then
                                     ' Units stacked under an inswing transom are 0.25 wider than
                                     ' the transom in total. Upper width 48 with 1 new window gives
-                                    ' 48.25, and StartX moves left by (48.25 - 48) / 2 = 0.125 per
-                                    ' window.
+                                    ' 48.25, and StartX moves left by (48.25 - 48) / 2 = 0.125 in
+                                    ' total, split over the windows.
                                     Dim sngNewWidth As Single = CSng((Params.UpperWindowset.Width + 0.25) / Params.NewWindowSet.Windows.Count)
                                     Dim oD As Dimension = Params.NewWindowSet.Windows(lC).Dimensions.Item("Call Width")
                                     If Not oD Is Nothing Then
@@ -173,7 +173,7 @@ Partial Public Class GrilleRatingScript
                                         Next
 
                                         'MOVE START X
-                                        Params.NewWindowSet.StartX -= CSng((sngNewWidth - Params.UpperWindowset.Width) / 2)
+                                        Params.NewWindowSet.StartX -= CSng((sngNewWidth * Params.NewWindowSet.Windows.Count - Params.UpperWindowset.Width) / 2 / Params.NewWindowSet.Windows.Count)
                                     End If
                                 End If
                             End If
@@ -198,7 +198,7 @@ Partial Public Class GrilleRatingScript
                                         ' Units stacked over an Old World Classic patio door share
                                         ' the door width less 5.5. Lower width 96 with 2 new
                                         ' windows gives 45.25 each. StartX then moves right by (96
-                                        ' - 45.25) / 2 = 25.375 per window.
+                                        ' - 90.5) / 2 = 2.75 in total, split over the windows.
                                         Dim sngNewWidth As Single = CSng((Params.LowerWindowset.Width - 5.5) / Params.NewWindowSet.Windows.Count)
                                         Dim oD As Dimension = Params.NewWindowSet.Windows(lC).Dimensions.Item("Call Width")
                                         If Not oD Is Nothing Then
@@ -218,7 +218,7 @@ Partial Public Class GrilleRatingScript
                                             Next
 
                                             'MOVE START X
-                                            Params.NewWindowSet.StartX += CSng((Params.LowerWindowset.Width - sngNewWidth) / 2)
+                                            Params.NewWindowSet.StartX += CSng((Params.LowerWindowset.Width - sngNewWidth * Params.NewWindowSet.Windows.Count) / 2 / Params.NewWindowSet.Windows.Count)
                                         End If
                                     End If
                                 End If
@@ -262,7 +262,7 @@ Partial Public Class GrilleRatingScript
                                         Next
 
                                         'MOVE START X
-                                        Params.NewWindowSet.StartX -= CSng((sngNewWidth - Params.UpperWindowset.Width) / 2)
+                                        Params.NewWindowSet.StartX -= CSng((sngNewWidth * Params.NewWindowSet.Windows.Count - Params.UpperWindowset.Width) / 2 / Params.NewWindowSet.Windows.Count)
                                     End If
                                 End If
                             End If
