@@ -403,17 +403,19 @@ Partial Public Class GrilleRatingScript
                             ' Overall takes the smaller of the two, e.g. positive 50 and
                             ' negative 40 give overall 40. With "Specify by Overall" both
                             ' sides hold the same value, so overall equals it. Both answers
-                            ' must convert with CSng; an empty or non-numeric answer throws
-                            ' here.
-                            If CSng(usePos) <= CSng(useNeg) Then
-                                useOverall = usePos
-                            Else
-                                useOverall = useNeg
+                            ' must convert with CSng; while either answer is empty the rule
+                            ' values are kept, and a non-numeric answer throws here.
+                            If Len(usePos) > 0 AndAlso Len(useNeg) > 0 Then
+                                If CSng(usePos) <= CSng(useNeg) Then
+                                    useOverall = usePos
+                                Else
+                                    useOverall = useNeg
+                                End If
+                                ' The answer strings are converted to Single on assignment.
+                                ActualPositiveRating = usePos
+                                ActualNegativeRating = useNeg
+                                ActualOverallRating = useOverall
                             End If
-                            ' The answer strings are converted to Single on assignment.
-                            ActualPositiveRating = usePos
-                            ActualNegativeRating = useNeg
-                            ActualOverallRating = useOverall
                         End If
 
                     End If
@@ -504,6 +506,7 @@ Partial Public Class GrilleRatingScript
         End If
 
         Dim LookupSettings As RatingRuleLookupSettings = Nothing
+        Dim StepCounter As ParadigmPerformance = Nothing
         Dim NumberOfPasses As Integer = 0
 
 
@@ -604,9 +607,9 @@ Partial Public Class GrilleRatingScript
 
                             If Not SourceWindow.ParentCommon Is Nothing Then
                                 If Not SourceWindow.ParentCommon.paradigmPerformanceList Is Nothing Then
-                                    ParadigmPerformanceCounter = _
+                                    StepCounter = _
                                         SourceWindow.ParentCommon.paradigmPerformanceList.AddCounter("PK Library 210", "CalculateActualRating - Getting Rules")
-                                    ParadigmPerformanceCounter.Start()
+                                    StepCounter.Start()
                                 End If
                             End If
 
@@ -626,8 +629,8 @@ Partial Public Class GrilleRatingScript
                             End Select
 
 
-                            If Not ParadigmPerformanceCounter Is Nothing Then
-                                ParadigmPerformanceCounter.Stop()
+                            If Not StepCounter Is Nothing Then
+                                StepCounter.Stop()
                             End If
 
                         End If
@@ -656,9 +659,9 @@ Partial Public Class GrilleRatingScript
 
             If Not SourceWindow.ParentCommon Is Nothing Then
                 If Not SourceWindow.ParentCommon.paradigmPerformanceList Is Nothing Then
-                    ParadigmPerformanceCounter = _
+                    StepCounter = _
                         SourceWindow.ParentCommon.paradigmPerformanceList.AddCounter("PK Library 210", "CalculateActualRating - Looking for Rating")
-                    ParadigmPerformanceCounter.Start()
+                    StepCounter.Start()
                 End If
             End If
 
@@ -744,8 +747,8 @@ Partial Public Class GrilleRatingScript
             ' Finished calculating value of like rules of CurrentType for this SourceWindow (or tried to, at least)
 
 
-            If Not ParadigmPerformanceCounter Is Nothing Then
-                ParadigmPerformanceCounter.Stop()
+            If Not StepCounter Is Nothing Then
+                StepCounter.Stop()
             End If
 
         End If
@@ -755,9 +758,9 @@ Partial Public Class GrilleRatingScript
         ' Performance question group.
         If Not SourceWindow.ParentCommon Is Nothing Then
             If Not SourceWindow.ParentCommon.paradigmPerformanceList Is Nothing Then
-                ParadigmPerformanceCounter = _
+                StepCounter = _
                     SourceWindow.ParentCommon.paradigmPerformanceList.AddCounter("PK Library 210", "CalculateActualRating - SetCalculatedRatingValues")
-                ParadigmPerformanceCounter.Start()
+                StepCounter.Start()
             End If
         End If
 
@@ -765,8 +768,8 @@ Partial Public Class GrilleRatingScript
         ' rules, Nothing is passed and the calculated ratings record -1.
         SetCalculatedRatingValues(SourceWindow, CurrentRatingRule, Not (CurrentRatingRule Is Nothing))
 
-        If Not ParadigmPerformanceCounter Is Nothing Then
-            ParadigmPerformanceCounter.Stop()
+        If Not StepCounter Is Nothing Then
+            StepCounter.Stop()
         End If
 
 
