@@ -314,7 +314,7 @@ Partial Public Class GrilleRatingScript
                             'PK Library 200 images are in the "QA\Milenix\Images" while 210 are in "QA\Milenix\Images\General"
                             'Using the version of this used by 210 in both PK Libraries because a single Script Library update will update both
                             'but a QA Library update will only affect the PK Library it is applied to.
-                            oAnswer.HelpImage = "QA\Milenix\Images\" & myBE & ".gif"
+                            oAnswer.HelpImage = "QA\Milenix\Images\General\" & myBE & ".gif"
                         Next
 
                     Case Else
