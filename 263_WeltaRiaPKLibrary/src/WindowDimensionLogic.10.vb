@@ -80,11 +80,11 @@ Partial Public Class WindowDimensionLogic
             If CSSharedFunctions.CC_IsForgentTripleSlidingWindow(SourceWindow) And SourceWindow.Dimensions("Sash Split").Value < (0.3333) Then
                 If CSSharedFunctions.CC_IsForgent2_0(SourceWindow) Then
                     SourceWindow.Dimensions("Sash Split").Value = (((SourceWindow.Width / 4) - 2.4375) / _
-                                                                 (((SourceWindow.Width / 4) - 2.4375) * 2) + ((SourceWindow.Width / 2) - 4.890625))
+                                                                 ((((SourceWindow.Width / 4) - 2.4375) * 2) + ((SourceWindow.Width / 2) - 4.890625)))
 
                 Else
                     SourceWindow.Dimensions("Sash Split").Value = (((SourceWindow.Width / 4) - 2.46875) / _
-                                                                 (((SourceWindow.Width / 4) - 2.46875) * 2) + ((SourceWindow.Width / 2) - 4.90625))
+                                                                 ((((SourceWindow.Width / 4) - 2.46875) * 2) + ((SourceWindow.Width / 2) - 4.90625)))
 
                 End If
 
@@ -93,19 +93,19 @@ Partial Public Class WindowDimensionLogic
                    SourceWindow.Dimensions("Sash Split").Value < (0.3333) Then
 
                 SourceWindow.Dimensions("Sash Split").Value = (((SourceWindow.Width / 4) - 2.5625) / _
-                                                             (((SourceWindow.Width / 4) - 2.5625) * 2) + ((SourceWindow.Width / 2) - 0.3125))
+                                                             ((((SourceWindow.Width / 4) - 2.5625) * 2) + ((SourceWindow.Width / 2) - 0.3125)))
 
 
             ElseIf CSSharedFunctions.CC_IsTripleSlider(SourceWindow) And (SlidingTypeS = "Replacement : 3 1/4"" Frame") And _
                 SourceWindow.Dimensions("Sash Split").Value < (0.3333) Then
 
                 SourceWindow.Dimensions("Sash Split").Value = (((SourceWindow.Width / 4) - 1.78125) / _
-                                                             (((SourceWindow.Width / 4) - 1.78125) * 2) + ((SourceWindow.Width / 2) - 3.5625))
+                                                             ((((SourceWindow.Width / 4) - 1.78125) * 2) + ((SourceWindow.Width / 2) - 3.5625)))
 
             ElseIf CSSharedFunctions.CC_IsPictureSlider(SourceWindow) And SourceWindow.Dimensions("Sash Split").Value < (0.3333) Then
 
                 SourceWindow.Dimensions("Sash Split").Value = (((SourceWindow.Width / 4) - 2.625) / _
-                                                             (((SourceWindow.Width / 4) - 2.625) * 2) + ((SourceWindow.Width / 2) - 0.6875))
+                                                             ((((SourceWindow.Width / 4) - 2.625) * 2) + ((SourceWindow.Width / 2) - 0.6875)))
 
             End If
             'End check for Triple Slider or Triple Picture Slider in IF statement
@@ -118,7 +118,7 @@ Partial Public Class WindowDimensionLogic
             If SourceWindow.Dimensions("Sash Split").Value < (0.3333) Then
 
                 SourceWindow.Dimensions("Sash Split").Value = (((SourceWindow.Width / 4) - 3.09375) / _
-                                                             (((SourceWindow.Width / 4) - 3.09375) * 2) + ((SourceWindow.Width / 2) - 1.1875))
+                                                             ((((SourceWindow.Width / 4) - 3.09375) * 2) + ((SourceWindow.Width / 2) - 1.1875)))
 
             End If
             'End check for Triple Sliding in IF statement
@@ -190,7 +190,7 @@ Partial Public Class WindowDimensionLogic
 
                     'Now when then default the Sash Split as normal.
                     SourceWindow.Dimensions("Sash Split").Value = (((SourceWindow.Width / 4) - 1.875) / _
-                                                                 (((SourceWindow.Width / 4) - 1.875) * 2) + ((SourceWindow.Width / 2) - 4))
+                                                                 ((((SourceWindow.Width / 4) - 1.875) * 2) + ((SourceWindow.Width / 2) - 4)))
 
                 End If
             End If 'end sash split defaulting.
