@@ -99,10 +99,9 @@ Partial Public Class WindowDimensionLogic : Inherits NonCS_DimensionLogic
 
             ' ********** set Frame Heights Standard Size add-on
             If (SourceWindow.Dimensions("Call Height") IsNot Nothing) Then
-                ' Only the fire-rated steel name is excluded here. Any other steel exterior
-                ' door takes this branch, so the steel height branch below is reached only by
-                ' fire-rated steel, or when the door direction is "For Fiberglass Door".
-                If (bExteriorDoor And feature <> "Fiberglass" And feature <> "Steel (Fire Rated)" And Not bVinyl And sDoorDirection <> "For Fiberglass Door") Then
+                ' Any feature containing "Steel" is excluded here, as in the width block, so
+                ' steel exterior doors take the steel height branch below.
+                If (bExteriorDoor And feature <> "Fiberglass" And Not feature.contains("Steel") And Not bVinyl And sDoorDirection <> "For Fiberglass Door") Then
                     If (family <> "Vivante Windows and Doors") Then
                         If ((family = "VistaLuxe Collection") And (Operation = "Outswing")) Then
                             ' Offsets stack across the sections below. For example, a
