@@ -133,7 +133,7 @@ Partial Public Class WindowDimensionLogic
         Dim NxtSizeGe As String = ""
         GetNextLargerSizeInformation(SourceWindow, NxtSizeGe, 0, 0, Nothing, Nothing)
         ' The question is changed only when the next larger size is one of its answers.
-        If Not uNominalsize.Answers(NxtSizeGe) Is Nothing Then
+        If Not uNominalsize Is Nothing AndAlso Not uNominalsize.Answers(NxtSizeGe) Is Nothing Then
             uNominalsize.HideAllAnswers()
             uNominalsize.Answers(NxtSizeGe).Visible = True
             uNominalsize.CurrentAnswer = uNominalsize.Answers(NxtSizeGe)
