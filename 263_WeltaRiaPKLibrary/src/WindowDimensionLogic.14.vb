@@ -260,7 +260,7 @@ Partial Public Class WindowDimensionLogic
                         Dim iColumn As Integer = 0
                         Dim iWoodPanel As Integer = 0
                         For Each oW As AWindow In oSlab.SubUnits
-                            SetVisualIndicators_Milenix_SR(oSlab, oAWindow, oW, iRow, iColumn, iGlass, iWoodPanel)
+                            SetVisualIndicators_Milenix_SR(oSlab, oSlab, oW, iRow, iColumn, iGlass, iWoodPanel)
                         Next
                     End If
                 Next
