@@ -242,8 +242,8 @@ Partial Public Class WindowDimensionLogic
                         If bDelete Then
                             oWindowgroup.mulls.Remove(oMull)
                             For Each oWindowset2 As AWindowset In oWindowgroup.WindowSets
-                                oWindowset.mulls.Remove(oMull)
-                                For Each oWindow As AWindow In oWindowset.Windows
+                                oWindowset2.mulls.Remove(oMull)
+                                For Each oWindow As AWindow In oWindowset2.Windows
                                     oWindow.LeftMulls.Remove(oMull)
                                     oWindow.RightMulls.Remove(oMull)
                                     oWindow.TopMulls.Remove(oMull)
