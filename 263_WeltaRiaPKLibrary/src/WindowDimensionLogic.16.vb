@@ -322,8 +322,7 @@ Partial Public Class WindowDimensionLogic
                     bIsSingleWindow = True
                 End If
                 ' A failure while building the shape is swallowed and only sets the flag. The
-                ' frame questions then keep whatever they held, and the fallback below runs
-                ' only if that is zero or less.
+                ' flag then sends the calculation to the bounding-box fallback below.
                 Try
                     Dim WinlistSource As New List(Of AWindow)
                     For Each w As AWindow In SourceWrap.Windows
@@ -497,8 +496,11 @@ Partial Public Class WindowDimensionLogic
             End If
 
         End If
-        ' This is the fallback when either frame dimension came out zero or less, or was never
-        ' set. It recomputes everything from the bounding box, as in the stacked branch.
+        ' This is the fallback when either frame dimension came out zero or less, or the frame
+        ' shape could not be generated. It recomputes everything from the bounding box, as in the stacked branch.
+        If bErrorGeneratingShape Then
+            needStandardCalcs = True
+        End If
         Dim qFrameMinWidth As Question = SourceWrap.QuestionGroups.FindQuestion("Overall Frame Width")
         If qFrameMinWidth IsNot Nothing AndAlso qFrameMinWidth.CurrentFloatValue <= 0.0 Then
             needStandardCalcs = True
