@@ -565,7 +565,6 @@ Partial Public Class WindowDimensionLogic
                     Select Case dimA.BackendName
                         Case "Overall Width, Projection, Angle"
                         Case "Individual, Overall Width"
-                        Case "Overall Width, Center Width, Angle"
                         Case "Overall Width, Flanker Width, Angle", "Overall Width, Center Width, Angle", _
                              "Overall, Flanker Width, Projection", "Flanker, Center, Overall Width", "Overall Width, Angle"
                             ' Overall-based entry types are hidden for grow-size windowsets,
