@@ -146,13 +146,13 @@ Partial Public Class WindowDimensionLogic
 		BB_SetOAHeight(BB_CalculateOAHeight(Windowset), Windowset)
 		'check if all the linked dims are greater than 0
 		'this means they all have a value except the unusedone
-		bFinalDimValidationCheck = BB_ValidateDimensionEntry(Windowset) Or bFinalDimValidationCheck
+		bFinalDimValidationCheck = BB_ValidateDimensionEntry(Windowset) And bFinalDimValidationCheck
 		If Not bFinalDimValidationCheck Then
 			'set the values back to old values
 			BB_ResetWindowset(Windowset, tempwindset, OldDimension)
 
 		End If
-		Return bresult
+		Return bFinalDimValidationCheck
 	End Function
 	Private Function BB_ValidateDimensionEntry(ByVal windowset As AWindowset) As Boolean
 		Dim value As Single
@@ -505,11 +505,11 @@ Partial Public Class WindowDimensionLogic
            result = -99
            If CenterWidth > 0 And OAWidth > 0 And FlankerWidth > 0 Then
                Dim tmpAngle As Single = BB_GetAngleofDeflection(windowset, True)
-               ' Angle from the law of cosines shape of a bay, returned in degrees and without
-               ' the horizontal addons; for example overall 100, center 50 and flanker 50 give
+               ' Angle from the law of cosines shape of a bay, returned in degrees, with the
+               ' horizontal addons taken off; for example overall 100, center 50 and flanker 50 give
                ' Acos(0.5), which is 60 degrees. A ratio outside -1 to 1 gives NaN, which the
                ' caller rejects.
-               tmpAngle = Math.Acos((OAWidth - CenterWidth) / (2 * FlankerWidth))
+               tmpAngle = Math.Acos((OAWidth - 2 * BB_GetOAWidthHorizontalAddons(windowset) - CenterWidth) / (2 * FlankerWidth))
                result = tmpAngle * (180 / Math.PI)
            End If
            Return result
