@@ -202,7 +202,7 @@ Partial Public Class WindowDimensionLogic
             '** Square contours (door, window) and door contours **
             Dim SquareFullFrame As Boolean = False
             ' This value is used only by the rough opening placement checks below.
-            SquareFullFrame = ((SourceWindowset.Shape = WindowTypes.Contour_Square_Door Or SourceWindowset.Shape = WindowTypes.Contour_Square_Window) Or (SourceWindowset.Shape = WindowTypes.Contour_Door))
+            SquareFullFrame = SourceWindowset IsNot Nothing AndAlso ((SourceWindowset.Shape = WindowTypes.Contour_Square_Door Or SourceWindowset.Shape = WindowTypes.Contour_Square_Window) Or (SourceWindowset.Shape = WindowTypes.Contour_Door))
             '******************************************
             Select Case CurrentTipToTipMeasurement
                 Case WeltaRia.TipToTipTypes.Daylite
