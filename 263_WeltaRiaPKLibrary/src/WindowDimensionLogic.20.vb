@@ -198,6 +198,8 @@ Partial Public Class WindowDimensionLogic
               side2AdjWidth = 0
               TotalSide1MullWidth = 0
               TotalSide2MullWidth = 0
+              TotalSide1Width = 0
+              TotalSide2Width = 0
               NumberOfSide1Sticky = 0
               NumberOfSide2Sticky = 0
               currentStartX = SourceWindowset.StartX
@@ -206,7 +208,7 @@ Partial Public Class WindowDimensionLogic
 
               For Each window As AWindow In SourceWindowset.Windows
                 WindowCornerUnitLocationDimension = window.Dimensions("Corner Unit Location")
-                winSideName = WindowCornerUnitLocationDimension.CurrentAnswerBackendName
+                winSideName = If(WindowCornerUnitLocationDimension Is Nothing, String.Empty, WindowCornerUnitLocationDimension.CurrentAnswerBackendName)
                 If Not WindowCornerUnitLocationDimension Is Nothing AndAlso Not WindowCornerUnitLocationDimension.CurrentAnswer Is Nothing Then
                   Select Case winSideName
                     Case "Side 1"
@@ -264,14 +266,14 @@ Partial Public Class WindowDimensionLogic
               ' the side width. Its units then lose stickiness and the next pass shares the
               ' width out.
               If cornerSide1UnitCount.CurrentFloatValue = NumberOfSide1Sticky AndAlso _
-               side1AdjWidth + TotalSide1MullWidth - cornerUnitFrameOffset <> side1Width Then
+               side1AdjWidth + TotalSide1MullWidth + cornerUnitFrameOffset <> side1Width Then
 
                 Side1NeedsUpdated = True
 
               End If
 
               If cornerSide2UnitCount.CurrentFloatValue = NumberOfSide2Sticky AndAlso _
-               side2AdjWidth + TotalSide2MullWidth - cornerUnitFrameOffset <> side2Width Then
+               side2AdjWidth + TotalSide2MullWidth + cornerUnitFrameOffset <> side2Width Then
 
                 Side2NeedsUpdated = True
 
