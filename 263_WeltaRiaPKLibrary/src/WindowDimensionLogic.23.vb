@@ -394,7 +394,7 @@ Partial Public Class WindowDimensionLogic
                         If (CSSharedFunctions.NumberComparisons.LT(DLORadiusDimension, smallestRadius, ntc) AndAlso (smallestRadius > 0)) Then
                             'The radius is currently less than the smallest radius. We need to update the short side and radius.
                             DropDimension = DLOHeight - DLOShortSideDimension
-                            DLORadiusDimension = CSng((DropDimension ^ 2 + DLOWidth ^ 2) / (2 * DropDimension))
+                            DLORadiusDimension = CSng((DropDimension ^ 2 + (DLOWidth / 2) ^ 2) / (2 * DropDimension))
                         End If
                 End Select
 
@@ -572,7 +572,9 @@ Partial Public Class WindowDimensionLogic
                     'If short side is greather than the DLO Height, something is wrong
                     'If there is no sum of square radius found, something is wrong
                     'If the radius is greater than the largest min width and less than the longest side of the DLO, that is wrong.
-                    If (((DropDimension > 0) AndAlso (DLOWidth = Single.MaxValue)) _
+                    If ((DropDimension <= 0) _
+                                OrElse _
+                                ((DropDimension > 0) AndAlso (DLOWidth = Single.MaxValue)) _
                                 OrElse _
                                 (CSSharedFunctions.NumberComparisons.GT(DropDimension, DLOWidth, ntc)) _
                                 OrElse _
