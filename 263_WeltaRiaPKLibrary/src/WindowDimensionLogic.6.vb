@@ -331,14 +331,28 @@ Partial Public Class WindowDimensionLogic
                     If tempDimension IsNot Nothing Then tempDimension.Value = NewDimension.Value - HeightOffsst
 
                 Case "Individual Panel Width"
-                    Dim WidthOnRight As Single
+                    Dim IndividualWidthofDoor As Single
                     Dim widthOffset As Single
-                    GetFrameWidthHeightAddonToStandard(window, WidthOnRight, widthOffset)
+                    Dim panelscount As Single = 1.0F
+                    If window.ParentWindowset IsNot Nothing AndAlso window.ParentWindowset.LayoutQuestions("Number of Panels Wide") IsNot Nothing Then panelscount = window.ParentWindowset.LayoutQuestions("Number of Panels Wide").CurrentFloatValue
+                    IndividualWidthofDoor = panelscount
+                    If CSSharedFunctions.CC_IsFoldingDoorOrWindow(window) Then
+                        GetFrameWidthHeightAddonToStandard_FoldingDoorWidthOffset(window, widthOffset)
+                    ElseIf CSSharedFunctions.CC_IsMultiSlide(window) Then
+                        GetFrameWidthHeightAddonToStandard_MultiSlideDoorWidthOffset(window, widthOffset)
+                        Dim pockettype As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(window, "Unit", "Pocket", True, "")
+                        Select Case pockettype
+                            Case "Pocket on Both Sides"
+                                IndividualWidthofDoor += 2
+                            Case "Pocket on Left - OSV", "Pocket on Right - OSV"
+                                IndividualWidthofDoor += 1
+                            Case Else
+                        End Select
+                    End If
                     tempDimension = window.Dimensions("Frame Width")
-                    ' The frame width is rebuilt from the first value returned by
-                    ' GetFrameWidthHeightAddonToStandard, not from the offset or panel count used
-                    ' in the frame-width case.
-                    If tempDimension IsNot Nothing Then tempDimension.Value = NewDimension.Value + WidthOnRight
+                    ' The frame width is rebuilt from the same offset and panel count used in
+                    ' the frame-width case.
+                    If tempDimension IsNot Nothing Then tempDimension.Value = NewDimension.Value * IndividualWidthofDoor + widthOffset
 
                 Case "Individual Panel Height"
                     Dim HeightOnTop As Single
