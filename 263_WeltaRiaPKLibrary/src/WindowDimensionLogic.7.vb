@@ -108,7 +108,6 @@ Partial Public Class WindowDimensionLogic
                         For Each o As Glass In MyWindow.glass
                             glassheight += o.Height
                         Next
-                        fNewFrameHeight = fNewFrameHeight + fDimensionDelta
                         ' This is the part of the edited unit's first glass height that lies
                         ' outside its daylight opening. It is added to the new value so that it
                         ' can be compared with the summed glass height. For example, a glass of 30
@@ -286,10 +285,10 @@ Partial Public Class WindowDimensionLogic
                         Exit For
                     Next
                 ElseIf bIsFoldingDoorOrWIndow Then
-                    ' Here only an edit on a glass other than the first changes the frame. An edit
-                    ' on the first glass stays as typed, with no frame change.
+                    ' Here only an edit on the first glass changes the frame, and the glass value is
+                    ' restored. An edit on any other glass stays as typed, with no frame change.
                     For Each o As AWindow In CommonConstants.FindSubUnits(MyWindow, "Glass")
-                        If oWindow Is o Then
+                        If oWindow IsNot o Then
                             Exit For
                         End If
 
