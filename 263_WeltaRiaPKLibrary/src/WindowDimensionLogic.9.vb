@@ -189,7 +189,7 @@ Partial Public Class WindowDimensionLogic
     Dim MullWidthTotal As Single
     ' Returns the width of the last matching right mull, not a sum, or 0 when there is none.
     For Each CurrentMull In SourceWindow.RightMulls
-      If SourceWindowset.mulls.Contains(SourceWindow.RightMull) Then
+      If SourceWindowset.mulls.Contains(CurrentMull) Then
         ' Transoms and mullions with an answer take its value; other mulls use their own Value.
         If (CurrentMull.MullType = MullTypes.Transom Or CurrentMull.MullType = MullTypes.Mullion) And Not CurrentMull.CurrentAnswer Is Nothing Then
           CurrentMull.Width = CurrentMull.CurrentAnswer.FloatValue
@@ -217,7 +217,7 @@ Partial Public Class WindowDimensionLogic
     ' Mirrors the right mull logic for top mulls: returns the last matching height and stretches
     ' unshaped mulls across the unit's width.
     For Each CurrentMull In SourceWindow.TopMulls
-      If SourceWindowset.mulls.Contains(SourceWindow.TopMull) Then
+      If SourceWindowset.mulls.Contains(CurrentMull) Then
         If (CurrentMull.MullType = MullTypes.Transom Or CurrentMull.MullType = MullTypes.Mullion) And Not CurrentMull.CurrentAnswer Is Nothing Then
           CurrentMull.Height = CurrentMull.CurrentAnswer.FloatValue
         Else
