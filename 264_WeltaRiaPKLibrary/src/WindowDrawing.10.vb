@@ -142,16 +142,17 @@ Partial Public Class WindowDrawing
                 ContainsUndecidedItem = True
             End If
 
-            ' These flags are assigned rather than accumulated, so after the loop they hold only
-            ' the last window's result. ContainsUndecidedItem and NeedsMilenixOptionApproval
-            ' differ: once True they stay True for the rest of the loop.
+            ' Most of these flags are assigned rather than accumulated, so after the loop they hold only
+            ' the last window's result. ContainsUndecidedItem, NeedsMilenixOptionApproval and the
+            ' other-item, other-part, special-order and lift and slide flags differ: once True
+            ' they stay True for the rest of the loop.
             ContainsCustomUnit = CC_IsCustomUnit(Window)
             ContainsOtherShape = CC_IsOtherShape(Window)
-            ContainsOtherMilenixItem = CC_IsOtherMilenixItem(Window)
-            ContainsOtherMilenixPart = CC_IsOtherMilenixPart(Window)
-            ContainsSpecialOrderItem = CC_IsSpecialOrderItem(Window)
+            ContainsOtherMilenixItem = ContainsOtherMilenixItem Or CC_IsOtherMilenixItem(Window)
+            ContainsOtherMilenixPart = ContainsOtherMilenixPart Or CC_IsOtherMilenixPart(Window)
+            ContainsSpecialOrderItem = ContainsSpecialOrderItem Or CC_IsSpecialOrderItem(Window)
             ContainsComponentPartsOtherComponent = CC_IsComponentPartsOtherComponent(Window)
-            ContainsLiftandSlide = CC_IsLiftandSlide(Window)
+            ContainsLiftandSlide = ContainsLiftandSlide Or CC_IsLiftandSlide(Window)
             ContainsStandAloneComponentParts = CC_IsStandAloneComponentParts(Window)
             ContainsStandAloneComponentPartsGlass = CC_IsStandAloneComponentPartsGlass(Window)
             ContainsStandAloneComponentPartsAluminumExtrusion = CC_IsStandAloneComponentPartsAluminumExtrusion(Window)
