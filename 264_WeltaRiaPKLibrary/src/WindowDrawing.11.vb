@@ -294,7 +294,7 @@ Partial Public Class WindowDrawing
     End Sub
 
     ''' <summary>
-    ''' Recomputes oPoint from its distance to pOrigin and an angle of Atan(dy / dx) plus dRadians.
+    ''' Recomputes oPoint from its distance to pOrigin and an angle of Atan2(dy, dx) plus dRadians.
     ''' </summary>
     Private Function RotatePoint(ByVal pOrigin As Point, ByVal oPoint As Point, ByVal dRadians As Double) As Point
         Dim dRadius As Double
@@ -303,8 +303,8 @@ Partial Public Class WindowDrawing
         'Determine our radius
         dRadius = Math.Sqrt(Math.Pow(pOrigin.X - oPoint.X, 2) + Math.Pow(pOrigin.Y - oPoint.Y, 2))
         'Find our initial angle
-        dTheta = Math.Atan((oPoint.Y - pOrigin.Y) / (oPoint.X - pOrigin.X))
-        ' Atan gives NaN only for 0 / 0, when the point equals the origin. That radius is 0, so
+        dTheta = Math.Atan2(oPoint.Y - pOrigin.Y, oPoint.X - pOrigin.X)
+        ' Atan2 gives 0 for 0, 0, when the point equals the origin. That radius is 0, so
         ' the result is the origin.
         If Double.IsNaN(dTheta) Then
             If dRadius = 0 Then
