@@ -159,7 +159,7 @@ Partial Public Class WindowDrawing
                     ' The level 10000 - StartY gives each row of corner units its own line level.
                     AddDrawDimension(ExistingHorizontalLines, WidthDetailLines, p.Value.Side1StartX - addOffsetH, p.Value.Side1StartX + p.Value.Side1Width + addOffsetv2, 10000 - p.Key, tmpinfo, tip_settings.FontSize, tip_settings.FontFamily, tip_settings.Color)
                     tmpinfo = GetTipToTipDimensionLineText(p.Value.Side2Width + addOffsetV + addOffsetH + addOffsetv2, OveralldimType, DrawingSettings)
-                    AddDrawDimension(ExistingHorizontalLines, WidthDetailLines, p.Value.Side2EndX - p.Value.Side2Width - addOffsetv2, p.Value.Side2EndX + addOffsetH, 10000 - p.Key, tmpinfo, tip_settings.FontSize, tip_settings.FontFamily, tip_settings.Color)
+                    AddDrawDimension(ExistingHorizontalLines, WidthDetailLines, p.Value.Side2EndX - p.Value.Side2Width - addOffsetv2, p.Value.Side2EndX + addOffsetV, 10000 - p.Key, tmpinfo, tip_settings.FontSize, tip_settings.FontFamily, tip_settings.Color)
                 Next
             End If
         End If
