@@ -354,6 +354,7 @@ Partial Public Class WindowDrawing
                                     If Not returnImage Is Nothing Then
                                         intWidth = returnImage.Width
                                         intHeight = returnImage.Height
+                                        returnImage.Dispose()
                                     End If
                                 Finally
                                     If ms IsNot Nothing Then
