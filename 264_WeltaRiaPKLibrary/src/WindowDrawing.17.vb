@@ -197,8 +197,8 @@ Partial Public Class WindowDrawing
             Case WindowTypes.Circle, WindowTypes.Ellipse
                 Call oParametric.AddParameter("Frame Radius", window.Dimensions("Frame Radius").Value)
                 Call oParametric.AddParameter("Frame Short Side", window.Dimensions("Frame Short Side").Value)
-                If window.Dimensions("Radius Point Offset") IsNot Nothing Then
-                    If window.Dimensions("Radius Point Offset").Value > 0 Then
+                If window.Dimensions("Frame Radius Point Offset") IsNot Nothing Then
+                    If window.Dimensions("Frame Radius Point Offset").Value > 0 Then
                         Call oParametric.AddParameter("Radius Point Offset", window.Dimensions("Frame Radius Point Offset").Value)
                     End If
                 End If
@@ -293,10 +293,10 @@ Partial Public Class WindowDrawing
                         arWidthHeight = WidthHeightCurrent.Split("x")
                     End If
                     ' Up to two trailing words are cut from the height part while it is longer
-                    ' than 3 characters. For example, "22 X 64 Full Lite" gives " 64 Full" and
-                    ' then " 64".
-                    If arWidthHeight(arWidthHeight.Length - 1).Length > 3 Then arWidthHeight(arWidthHeight.Length - 1) = arWidthHeight(arWidthHeight.Length - 1).Substring(0, arWidthHeight(arWidthHeight.Length - 1).LastIndexOf(" "))
-                    If arWidthHeight(arWidthHeight.Length - 1).Length > 3 Then arWidthHeight(arWidthHeight.Length - 1) = arWidthHeight(arWidthHeight.Length - 1).Substring(0, arWidthHeight(arWidthHeight.Length - 1).LastIndexOf(" "))
+                    ' than 3 characters. For example, "22 X 64 Full Lite" gives "64 Full" and
+                    ' then "64".
+                    If arWidthHeight(arWidthHeight.Length - 1).Trim.Length > 3 AndAlso arWidthHeight(arWidthHeight.Length - 1).Trim.Contains(" ") Then arWidthHeight(arWidthHeight.Length - 1) = arWidthHeight(arWidthHeight.Length - 1).Trim.Substring(0, arWidthHeight(arWidthHeight.Length - 1).Trim.LastIndexOf(" "))
+                    If arWidthHeight(arWidthHeight.Length - 1).Trim.Length > 3 AndAlso arWidthHeight(arWidthHeight.Length - 1).Trim.Contains(" ") Then arWidthHeight(arWidthHeight.Length - 1) = arWidthHeight(arWidthHeight.Length - 1).Trim.Substring(0, arWidthHeight(arWidthHeight.Length - 1).Trim.LastIndexOf(" "))
                     ' 7 is used for any part that does not parse as a number.
                     WidthLessStile = 7
                     HeightLessRail = 7
