@@ -748,7 +748,7 @@ Partial Public Class WindowDrawing
                                             ' Only Heritage, Classic and Ultra reach this point.
                                             ' The nested select repeats the crank-out values used
                                             ' for casements above.
-                                            Case "Match Crank Out Profile", "Match Push Out Profile", "Match EP Push Out Profile", "Match XL Crank Out Profile", "Match EP Crank Out"
+                                            Case "Match Crank Out Profile", "Match Push Out Profile", "Match EP Push Out Profile", "Match XL Crank Out Profile", "Match EP Crank Out Profile"
 
                                                 Select Case window.SeriesName
 
