@@ -355,11 +355,11 @@ Partial Public Class WindowDrawing
                             End If
                         Next
                     End If
-                    If setWindow.ProductConfiguration = ProductConfigurations.BayWall Then
+                    If setWindow.ProductConfiguration = ProductConfigurations.BowWall Then
                         angle -= winDeflectAngle
                     Else
-                        ' On a bow wall the angle turns only after the first unit and after the
-                        ' second-to-last unit, so every unit in between shares one angle. On a bay
+                        ' On a bay wall the angle turns only after the first unit and after the
+                        ' second-to-last unit, so every unit in between shares one angle. On a bow
                         ' wall it turns after every unit. The order matters because each unit's
                         ' dimension uses the angle left by the units before it.
                         If setWin.Equals(setWindow.Windows(0)) OrElse setWin.Equals(setWindow.Windows(setWindow.Windows.Count - 2)) Then
