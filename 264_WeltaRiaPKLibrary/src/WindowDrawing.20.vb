@@ -124,7 +124,7 @@ Partial Public Class WindowDrawing
             Next
         End If
 
-        oProdConfig = SourceCommon.WindowSets(0).ProductConfiguration
+        If SourceCommon.WindowSets.Count > 0 Then oProdConfig = SourceCommon.WindowSets(0).ProductConfiguration
 
 
         If Angle > 0 Then
