@@ -43,7 +43,7 @@ Partial Public Class WindowDrawing
                                 ' the end.
                                 sortedSegments.RemoveAt(i)
                                 Exit For
-                            Else
+                            ElseIf ey > mull.StartY AndAlso sy < mull.EndY Then
                                 'Remove old segment
                                 s = sortedSegments(i)
                                 ' Pieces outside the mull's span survive only if longer than
@@ -86,7 +86,7 @@ Partial Public Class WindowDrawing
                             If sy <= mull.EndY AndAlso ey >= mull.StartY Then
                                 sortedSegments.RemoveAt(i)
                                 Exit For
-                            Else
+                            ElseIf sy > mull.StartY AndAlso ey < mull.EndY Then
                                 'Remove old segment
                                 s = sortedSegments(i)
                                 sortedSegments.Remove(s)
@@ -122,7 +122,7 @@ Partial Public Class WindowDrawing
                             If sx >= mull.StartX AndAlso ex <= mull.EndX Then
                                 sortedSegments.RemoveAt(i)
                                 Exit For
-                            Else
+                            ElseIf ex > mull.StartX AndAlso sx < mull.EndX Then
                                 s = sortedSegments(i)
                                 sortedSegments.Remove(s)
                                 ' The Top side expects increasing X: one piece runs from sx to
@@ -157,7 +157,7 @@ Partial Public Class WindowDrawing
                             If sx <= mull.EndX AndAlso ex >= mull.StartX Then
                                 sortedSegments.RemoveAt(i)
                                 Exit For
-                            Else
+                            ElseIf sx > mull.StartX AndAlso ex < mull.EndX Then
                                 s = sortedSegments(i)
                                 sortedSegments.Remove(s)
                                 ' The Bottom side expects decreasing X: this piece runs from
@@ -245,10 +245,10 @@ Partial Public Class WindowDrawing
               Math.Abs(SharedLibrary.DrawingHelpers.GetAngle(currentOffsetSegment.OffsetSegment.LineSeg) - SharedLibrary.DrawingHelpers.GetAngle(preOffsetSegment.OffsetSegment.LineSeg)) < 0.0000125 Then
                 ' Both pieces end up with the larger offset so the joined edge moves by one
                 ' amount. A segment marked ExcludeFromMatchingOffset keeps its own value.
-                If SegmentWithOffsetList(i).OffSet > SegmentWithOffsetList(i - 1).OffSet AndAlso SegmentWithOffsetList(i - 1).ExcludeFromMatchingOffset = False Then
-                    SegmentWithOffsetList(i - 1).OffSet = SegmentWithOffsetList(i).OffSet
-                ElseIf SegmentWithOffsetList(i).OffSet < SegmentWithOffsetList(i - 1).OffSet AndAlso SegmentWithOffsetList(i).ExcludeFromMatchingOffset = False Then
-                    SegmentWithOffsetList(i).OffSet = SegmentWithOffsetList(i - 1).OffSet
+                If SegmentWithOffsetList(i).OffSet > preOffsetSegment.OffSet AndAlso preOffsetSegment.ExcludeFromMatchingOffset = False Then
+                    preOffsetSegment.OffSet = SegmentWithOffsetList(i).OffSet
+                ElseIf SegmentWithOffsetList(i).OffSet < preOffsetSegment.OffSet AndAlso SegmentWithOffsetList(i).ExcludeFromMatchingOffset = False Then
+                    SegmentWithOffsetList(i).OffSet = preOffsetSegment.OffSet
                 End If
                 ' The previous segment is stretched to the current one's end and records it in
                 ' OriginalSegments before the current one is dropped from the list.
@@ -297,8 +297,9 @@ Partial Public Class WindowDrawing
             Next
         End If
 
-        For i = 0 To offsetSegmentList.Count - 1
-            If i = offsetSegmentList.Count Then Exit For
+        i = 0
+        While i < offsetSegmentList.Count
+            If i = offsetSegmentList.Count Then Exit While
             Dim currentOffsetSegment As CompSegmentWithOffset = offsetSegmentList(i)
 
             Dim preOffsetSegment As CompSegmentWithOffset
@@ -415,7 +416,8 @@ Partial Public Class WindowDrawing
                     End If
                 End If
             End If
-        Next
+            i += 1
+        End While
         Dim newOffsetSegmentList As List(Of CompSegmentWithOffset) = New List(Of CompSegmentWithOffset)
         Dim listOfSegmentRadius As List(Of CompSegmentWithOffset) = New List(Of CompSegmentWithOffset)
         Dim newTmpOffsetSegmentList As List(Of CompSegmentWithOffset) = New List(Of CompSegmentWithOffset)
@@ -426,7 +428,7 @@ Partial Public Class WindowDrawing
         If Not offsetSegmentList Is Nothing AndAlso offsetSegmentList.Count > 0 Then
             newTmpOffsetSegmentList.Add(offsetSegmentList(0))
             For i = 1 To offsetSegmentList.Count - 1
-                preSegment = offsetSegmentList(i - 1)
+                preSegment = newTmpOffsetSegmentList(newTmpOffsetSegmentList.Count - 1)
                 currentSegment = offsetSegmentList(i)
                 ' The empty branch lets a vertical pair fall through to the join below, as a
                 ' horizontal pair does. Any other pair is kept as it is.
@@ -437,7 +439,8 @@ Partial Public Class WindowDrawing
                 End If
 
                 preSegment.OffsetSegment.EndPoint = currentSegment.OffsetSegment.EndPoint
-                UpdateCompSegmentProperties(offsetSegmentList(i - 1), preSegment.OffsetSegment.Seg)
+                preSegment.OffsetSegment.Seg = New LineSegment(preSegment.OffsetSegment.StartPoint.X, preSegment.OffsetSegment.StartPoint.Y, currentSegment.OffsetSegment.EndPoint.X, currentSegment.OffsetSegment.EndPoint.Y)
+                UpdateCompSegmentProperties(preSegment, preSegment.OffsetSegment.Seg)
                 preSegment.OriginalSegments.Add(currentSegment)
             Next
 
