@@ -298,10 +298,11 @@ Partial Public Class WindowDrawing
           aSegs(i).Seg = oRadSeg
           aSegs(i).Orientation = Orientation.Top
         Catch ex4 As Exception
-          ReDim Preserve aSegs(i - 1)
+          aSegs(i).Seg = Nothing
         End Try
       End Try
     Next
+    aSegs = Array.FindAll(aSegs, Function(s As CompSegment) s.Seg IsNot Nothing)
 
     Dim aLines(1) As LineSegment
     Dim aAngles(1) As Double
