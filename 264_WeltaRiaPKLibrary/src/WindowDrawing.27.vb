@@ -197,6 +197,7 @@ Partial Public Class WindowDrawing
             Dim oCopy As CompSegmentWithOffset = New CompSegmentWithOffset(Me.SourceWindow, Me.OffsetSegment, Me.OffSet)
             oCopy.ExcludeFromMatchingOffset = Me.ExcludeFromMatchingOffset
             oCopy.InsertKey = Me.InsertKey
+            oCopy.InsertLocation = Me.InsertLocation
             ' The copy has its own list, but its entries are the same objects as this one's.
             oCopy.OriginalSegments.AddRange(Me.OriginalSegments)
             Return oCopy
