@@ -236,7 +236,7 @@ Partial Public Class WindowDrawing
                     End If
 
                     ' if the finsih choices are primed, unfinished etc. then the image is changed to either the primed or species type image
-                    If sExtFrameType = "Primed Latex" Or sExtFrameType = "Poly Primed" Then
+                    If sExtFrameType = "Primed Latex" Or sExtFrameType = "Poly Primed" Or sExtFrameType = "Custom Latex" Then
                         sGrilleExt = "QA\Milenix\Images\ALL_EXTCOLOR\Primed.gif"
                     ElseIf sExtFrameType = "Unfinished" Or sExtFrameType = "Double Coat Clear" Or sExtFrameType = "High Performance Clear" Then
                         ' This branch is reached only for Wood Removable, PDL or True Divided
