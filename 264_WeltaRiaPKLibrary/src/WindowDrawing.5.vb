@@ -56,6 +56,7 @@ Partial Public Class WindowDrawing
             Dim radius As Single = 0
             Dim activeQuestion As Question = Nothing
             For Each oWin As Window In SourceCommon.Windows
+                activeQuestion = Nothing
                 If Not oWin.QuestionGroups("Unit Type") Is Nothing Then
                     activeQuestion = oWin.QuestionGroups("Unit Type").Questions("Swing Orientation")
                 End If
