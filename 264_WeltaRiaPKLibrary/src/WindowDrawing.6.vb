@@ -524,7 +524,6 @@ Partial Public Class WindowDrawing
 
                     DrawHandleDim.ShowLines = False
                     LayerContainer.AddPrime(DrawHandleDim)
-                    oWin.oPC.AddLayer(LayerContainer)
 
                     DrawHandleDim = New RenderControl.Primes.DrawDimensionLine( _
                        oWin.StartX + oWin.Width / 2 + 1.765625, _
