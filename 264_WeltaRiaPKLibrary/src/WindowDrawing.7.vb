@@ -602,13 +602,14 @@ Partial Public Class WindowDrawing
 
                     If sForWhichSubUnit = "Left" Then
                         bAtLeastOneInSet = True
-                        ' Example: Window.Width 72 and W.Width 36 give 27 for Left and 45 for
-                        ' Right. The initial W.StartX is only kept when nothing is drawn.
-                        fCenterX = Window.Width / 2 - W.Width / 4
+                        ' Example: Window.Width 72 and W.Width 36 give Window.StartX + 27 for Left
+                        ' and Window.StartX + 45 for Right. The initial W.StartX is only kept when
+                        ' nothing is drawn.
+                        fCenterX = Window.StartX + Window.Width / 2 - W.Width / 4
                         fComponentPartHeight = fComponentPartHeight + W.Height / 2
                     ElseIf sForWhichSubUnit = "Right" Then
                         bAtLeastOneInSet = True
-                        fCenterX = Window.Width / 2 + W.Width / 4
+                        fCenterX = Window.StartX + Window.Width / 2 + W.Width / 4
                         fComponentPartHeight = fComponentPartHeight + W.Height / 2
                     End If
 
@@ -650,17 +651,17 @@ Partial Public Class WindowDrawing
 
                     If sForWhichSubUnit = "Left" Then
                         bAtLeastOneInSet = True
-                        ' Example: Window.Width 90 and W.Width 90 give 15 for Left, 45 for
-                        ' Center and 75 for Right.
-                        fCenterX = Window.Width / 2 - W.Width / 3
+                        ' Example: Window.Width 90 and W.Width 90 give Window.StartX plus 15 for
+                        ' Left, 45 for Center and 75 for Right.
+                        fCenterX = Window.StartX + Window.Width / 2 - W.Width / 3
                         fComponentPartHeight = fComponentPartHeight + W.Height / 2
                     ElseIf sForWhichSubUnit = "Right" Then
                         bAtLeastOneInSet = True
-                        fCenterX = Window.Width / 2 + W.Width / 3
+                        fCenterX = Window.StartX + Window.Width / 2 + W.Width / 3
                         fComponentPartHeight = fComponentPartHeight + W.Height / 2
                     ElseIf sForWhichSubUnit = "Center" Then
                         bAtLeastOneInSet = True
-                        fCenterX = Window.Width / 2
+                        fCenterX = Window.StartX + Window.Width / 2
                         fComponentPartHeight = fComponentPartHeight + W.Height / 2
                     End If
 
