@@ -150,6 +150,7 @@ Partial Public Class WindowDrawing
                                         ' Get the window and the main window.
                                         sourceMainWindow = SharedLibrary.GetMainWindow(window)
 
+                                        DLOProjectionInch = 0
                                         ' The drop lookup falls back from the subunit to its
                                         ' main window. A custom drop is used only when the
                                         ' drop dimension is visible and the custom value is
@@ -385,6 +386,9 @@ Partial Public Class WindowDrawing
                                 ' needs a radius of at least the width. Example: radius 51 and
                                 ' width 24 give 51 - 45 = 6.
                                 If DLOProjectionInch <= 0 Then
+                                    If DLORadiusInch < imposterlessBoundingProperties.SharedDLOWidth Then
+                                        DLORadiusInch = imposterlessBoundingProperties.SharedDLOWidth
+                                    End If
                                     DLOProjectionInch = DLORadiusInch - Sqrt(System.Math.Pow(DLORadiusInch, 2) _
                                                                       - System.Math.Pow(imposterlessBoundingProperties.SharedDLOWidth, 2))
                                     DLOShortSideInch = imposterlessBoundingProperties.OverallHeight - DLOProjectionInch
