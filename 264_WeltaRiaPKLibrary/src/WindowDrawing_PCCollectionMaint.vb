@@ -1247,6 +1247,7 @@ Partial Public Class WindowDrawing
                                 If Not cInnerlineImage Is Nothing Then
                                     ImageWidth = cInnerlineImage.Width
                                     ImageHeight = cInnerlineImage.Height
+                                    cInnerlineImage.Dispose()
                                 End If
                             End Using
 
@@ -1335,6 +1336,7 @@ Partial Public Class WindowDrawing
                                 If Not cInnerlineImage Is Nothing Then
                                     ImageWidth = cInnerlineImage.Width
                                     ImageHeight = cInnerlineImage.Height
+                                    cInnerlineImage.Dispose()
                                 End If
                             End Using
 
@@ -1387,6 +1389,7 @@ Partial Public Class WindowDrawing
                                 If Not cInnerlineImage Is Nothing Then
                                     ImageWidth = cInnerlineImage.Width
                                     ImageHeight = cInnerlineImage.Height
+                                    cInnerlineImage.Dispose()
                                 End If
                             End Using
 
@@ -1506,6 +1509,7 @@ Partial Public Class WindowDrawing
                         If Not cInnerlineImage Is Nothing Then
                             ImageWidth = cInnerlineImage.Width
                             ImageHeight = cInnerlineImage.Height
+                            cInnerlineImage.Dispose()
                         End If
                     End Using
 
@@ -1533,7 +1537,7 @@ Partial Public Class WindowDrawing
                     aRectangle.AddLine(50, 0, 0, 0)
 
                 End If
-                aRectangle.SetImage("\\" & strImageFileName)
+                aRectangle.SetImage(If(strImageFileName.StartsWith("\"), strImageFileName, "\\" & strImageFileName))
 
             End If
 
