@@ -39,9 +39,9 @@ Partial Public Class CalcLimitations
         'IF UNIT IS BEADED CASING WITH STORM, ADD A LIMITATION (HARD)
         bAddLimitation = False
         Dim strApplyStorm As String
-        ' Answer texts are compared exactly, so a casing answer with a part suffix does not match
-        ' these two values.
-        If (strExteriorCasingProfile = "3 1/2"" Beaded Casing" Or strExteriorCasingProfile = "2"" Beaded Casing") Then
+        ' Answer texts are compared by their leading text, so a casing answer with a part suffix
+        ' still matches these two values.
+        If (strExteriorCasingProfile.StartsWith("3 1/2"" Beaded Casing") Or strExteriorCasingProfile.StartsWith("2"" Beaded Casing")) Then
             For intWindowCounter As Integer = 0 To common.Windows.Count - 1
                 strApplyStorm = CSSharedFunctions.GetQuestionCurrentBackEndValue(common.Windows(intWindowCounter), "Hardware-Accessories", "Storm Window Combination", True, "")
                 If strApplyStorm = "Yes" Or strApplyStorm = "Prep" Then
@@ -245,10 +245,9 @@ Partial Public Class CalcLimitations
             Dim strDoorSillCap As String
             Dim bcheck As Boolean
             For intWindowCounter As Integer = 0 To common.Windows.Count - 1
-                ' Both values come from the first window on every pass, so the loop gives the same
-                ' result as a single check.
-                strDoorSillCap = CSSharedFunctions.GetQuestionCurrentBackEndValue(common.Windows(0).ParentWrapping, "Casing-Jambs-Trim", "Door Sill", True, "")
-                bcheck = CSSharedFunctions.CC_IsCGImyQ(common.Windows(0))
+                ' Both values are read for each unit in turn, so any unit can raise the note.
+                strDoorSillCap = CSSharedFunctions.GetQuestionCurrentBackEndValue(common.Windows(intWindowCounter).ParentWrapping, "Casing-Jambs-Trim", "Door Sill", True, "")
+                bcheck = CSSharedFunctions.CC_IsCGImyQ(common.Windows(intWindowCounter))
                 If (strDoorSillCap = "Adjustable Wood Cap") And (bcheck = False) Then
                     bAddLimitation = True
                     Exit For
