@@ -104,6 +104,7 @@ Partial Public Class CalcLimitations
             Dim smg As MullList = ValidateApproval_GetAllFactoryFieldMulls(common)
             For Each m As Mull In smg
                 bHardLimit = False
+                bHasTopVMull = False
                 'check all mulls that are Narrow Mull Post
                 If m.SelectedMullOption IsNot Nothing AndAlso m.SelectedMullOption.BackendName = "Narrow (Mull Post)" Then
                     Dim winList As New WindowList
