@@ -648,10 +648,8 @@ Partial Public Class CalcLimitations
 
                     Dim c_Glass As New WindowList
 
-                    ' Glass is gathered from every window in common, not just the current one.
-                    ' With several qualifying units, each piece is checked once per unit. This
-                    ' changes nothing, because the flags are only ever set True.
-                    For Each glas As Window In FindSubUnits(common.Windows, "Glass")
+                    ' Glass is gathered from the current window only.
+                    For Each glas As Window In FindSubUnits(common.Windows(intCount), "Glass")
                         c_Glass.Add(glas)
                     Next
 
@@ -848,7 +846,7 @@ Partial Public Class CalcLimitations
 
                     Dim c_Glass As New WindowList
 
-                    For Each glas As Window In FindSubUnits(common.Windows, "Glass")
+                    For Each glas As Window In FindSubUnits(common.Windows(intCount), "Glass")
                         c_Glass.Add(glas)
                     Next
 
@@ -930,6 +928,15 @@ Partial Public Class CalcLimitations
                                                                strOverrideSize)
 
         End If
+
+        If bIsRailTooWide Then AddWindowLimitation_Sizing_Overrideable("Custom top rail dimension(s) are under minimum of 2-53/64"".", common, strOverrideSize)
+        If bIsStileTooWide Then AddWindowLimitation_Sizing_Overrideable("Custom top rail dimension(s) are over maximum of 24"".", common, strOverrideSize)
+        If bIsIntermediateRailTooWide Then AddWindowLimitation_Sizing_Overrideable("Custom bottom rail dimension(s) are under minimum of 4-17/32"".", common, strOverrideSize)
+        If bIsIntermediateStileTooWide Then AddWindowLimitation_Sizing_Overrideable("Custom bottom rail dimension(s) are over maximum of 24"".", common, strOverrideSize)
+        If bIsVentTooShort Then AddWindowLimitation_Sizing_Overrideable("Custom left stile dimension(s) are under minimum of 2-53/64"".", common, strOverrideSize)
+        If bIsStileTooShort Then AddWindowLimitation_Sizing_Overrideable("Custom left stile dimension(s) are over maximum of 24"".", common, strOverrideSize)
+        If bIsIntermediateVentTooShort Then AddWindowLimitation_Sizing_Overrideable("Custom right stile dimension(s) are under minimum of 2-53/64"".", common, strOverrideSize)
+        If bIsIntermediateStileVentTooShort Then AddWindowLimitation_Sizing_Overrideable("Custom right stile dimension(s) are over maximum of 24"".", common, strOverrideSize)
 
         bIsRailTooWide = False
         bIsStileTooWide = False
@@ -1240,12 +1247,11 @@ Partial Public Class CalcLimitations
                     End If
 
                     If bHaveIR3 = True Then
-                        If Not SinglesAreEqual(sillWidth + int3Location + int3Width + stickingWidth, int3RailLocFromBottom) Then
-                            If int3RailLocFromBottom > (int2RailLocFromBottom + int3OverallWidth) AndAlso int3RailLocFromBottom < (dblHeight - headOverallWidth) Then
-                                'do nothing, proceed
-                            Else
-                                bIsRailTooWide = True
-                            End If
+                        If SinglesAreEqual(sillWidth + int3Location + int3Width + stickingWidth, int3RailLocFromBottom) AndAlso _
+                            int3RailLocFromBottom > (int2RailLocFromBottom + int3OverallWidth) AndAlso int3RailLocFromBottom < (dblHeight - headOverallWidth) Then
+                            'do nothing, proceed
+                        Else
+                            bIsRailTooWide = True
                         End If
 
                     End If
@@ -1274,11 +1280,11 @@ ExitLoop:
         'PMP-2297
         For intCount = 0 To common.Windows.Count - 1
 
-            Dim strMantel As String = GetQuestionCurrentBackEndValue(common.Windows(0), "Hardware-Accessories", "Mantel")
+            Dim strMantel As String = GetQuestionCurrentBackEndValue(common.Windows(intCount), "Hardware-Accessories", "Mantel")
 
             ' A blank mantel answer or "No Mantel" skips the check.
             If strMantel <> "" And strMantel <> "No Mantel" Then
-                Dim strLockHeight As String = GetQuestionCurrentBackEndValue(common.Windows(0), "Hardware-Accessories", "Lock Height")
+                Dim strLockHeight As String = GetQuestionCurrentBackEndValue(common.Windows(intCount), "Hardware-Accessories", "Lock Height")
 
                 Dim dblLockHeight As Single = 0
                 Dim dblMinOGToLockDistance As Single = 6
