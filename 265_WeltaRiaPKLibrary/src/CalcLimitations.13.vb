@@ -515,6 +515,11 @@ Partial Public Class CalcLimitations
         AddWindowLimitation_Sizing_Overrideable(strMessage, common, strOverrideSize)
       End If
 
+      If Warranty100LeftThenThreeMore2 = True Then
+        strMessage = "Glass cannot exceed 89 square feet."
+        AddWindowLimitation_Sizing_Overrideable(strMessage, common, strOverrideSize)
+      End If
+
       If SingleGlazedWarrantyAbove19 = True Then
         AddWindowLimitation_Hard("Single Glazed glass exceeding 19 square feet must be tempered.", common)
       End If
@@ -724,7 +729,7 @@ Partial Public Class CalcLimitations
                 WarrantyAbove35 = True
               End If
             End If
-            If WarrantyAbove35 Then
+            If WarrantyAbove35 And Not bCreateMessage Then
               bCreateMessage = True
               AddWindowLimitation_Sizing_Overrideable(sLaminatedMessage, common, strOverrideSize)
             End If
@@ -843,6 +848,7 @@ Partial Public Class CalcLimitations
       'Glass weight mulled above a double door
       WarrantyAbove35 = False
       For j As Integer = 0 To common.Windows.Count - 1
+        PanelsWide = 0
         If common.Windows(j).ParentWindowset IsNot Nothing AndAlso common.Windows(j).ParentWindowset.LayoutQuestions("Number of Panels Wide") IsNot Nothing Then
           PanelsWide = common.Windows(j).ParentWindowset.LayoutQuestions("Number of Panels Wide").CurrentFloatValue
         End If
