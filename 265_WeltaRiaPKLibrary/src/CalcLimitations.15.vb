@@ -31,10 +31,8 @@ Partial Public Class CalcLimitations
             If strAutomation = "Specify" Or _
                 strAutomation = "Standard" Or _
                 strAutomation = "Premium" Then
-                ' Fires when at least one wall switch answer is non-blank and the two answers
-                ' are not both "0". A blank answer is not treated as "0" in the second test,
-                ' so "0" paired with blank still matches.
-                If (strIntWallSwitch <> "" Or strExtWallSwitch <> "") And (strIntWallSwitch <> "0" Or strExtWallSwitch <> "0") Then
+                ' Fires when at least one wall switch answer is neither blank nor "0".
+                If (strIntWallSwitch <> "" And strIntWallSwitch <> "0") Or (strExtWallSwitch <> "" And strExtWallSwitch <> "0") Then
                     blnFound = True
                     Exit For
                 End If
