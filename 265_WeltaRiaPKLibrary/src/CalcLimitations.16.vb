@@ -264,7 +264,7 @@ Partial Public Class CalcLimitations
 
         blnMin = False
         For intLoop_AWN = 0 To common.Windows.Count - 1
-            If CSSharedFunctions.CC_IsAwning(common.Windows(0)) Then
+            If CSSharedFunctions.CC_IsAwning(common.Windows(intLoop_AWN)) Then
                 Dim window_Hardware As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(common.Windows(intLoop_AWN), "Hardware-Accessories", "Window Hardware", True, "")
                 Dim strGATypeBackEnd As String = CSSharedFunctions.GetGrilleAppBackEndValue(common.Windows(intLoop_AWN).grilleapp)
 
@@ -374,16 +374,16 @@ Partial Public Class CalcLimitations
 
         For i = 0 To common.Windows.Count - 1
             strError = ""
-            strSubUnitType = CSSharedFunctions.GetQuestionCurrentBackEndValue(common.Windows(0), "Unit", "Sub Unit Type", True, "")
+            strSubUnitType = CSSharedFunctions.GetQuestionCurrentBackEndValue(common.Windows(i), "Unit", "Sub Unit Type", True, "")
+            strLiteDivision = CSSharedFunctions.GetQuestionCurrentBackEndValue(common.Windows(i), "Unit", "Unit Type", True, "")
 
             For Each w As Window In common.Windows(i).SubUnits
                 If Not w.glass Is Nothing Then
                     If w.glass.Count > 0 Then
                         sSubUnitName = w.SubUnitName.ToString()
 
-                        ' By this point strLiteDivision holds the Unit Type read for the last
-                        ' window in the copper bar loop, not the value read from window 0 at the
-                        ' top.
+                        ' strLiteDivision holds the Unit Type read for this window at the top
+                        ' of this loop.
                         If strLiteDivision = "Grille Only" Then
                             If Not w.glass(0).Questions("Grille Division Type") Is Nothing AndAlso
                                     Not w.glass(0).Questions("Grille Division Type").CurrentAnswer Is Nothing Then
