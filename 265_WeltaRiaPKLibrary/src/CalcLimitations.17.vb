@@ -102,6 +102,7 @@ Partial Public Class CalcLimitations
         Dim win As AWindow
         Dim strOverride As String
         Dim strCurrent As String
+        Dim bFirstWindow As Boolean = True
 
         ' The message is always added as Soft, even when the size is approved; only
         ' strOverrideSize reflects the approval state.
@@ -116,7 +117,8 @@ Partial Public Class CalcLimitations
             ' counting as approved.
             strCurrent = CSSharedFunctions.GetQuestionCurrentBackEndValue(win, "Internal Use", "Approve Size Limitations", False, "")
             'If it hasn't been set to true already, then set it now, because one window in the mix might be good with the override, but others in the group might not.
-            If strOverride = "" Or strCurrent <> "Yes" Then strOverride = strCurrent
+            If bFirstWindow Or strCurrent <> "Yes" Then strOverride = strCurrent
+            bFirstWindow = False
         Next win
 
         'Override the size check
