@@ -507,7 +507,7 @@ Partial Public Class CalcLimitations
                                         End If
 
 
-                                        If (bAnchoredAtKneeWallCaseFound_End2 = False AndAlso bEndsWithin_End1 = False) Then
+                                        If (bAnchoredAtKneeWallCaseFound_End2 = False AndAlso bEndsWithin_End2 = False) Then
                                             'we need to find the orientation closest to the side to base limitation on.
                                             '   otherwise, mulls can be limited with an initial evaluation of one or multiple windows on each side.
                                             If (oWindowEndTop Is Nothing = False AndAlso CSSharedFunctions.CC_RunQASizedBasedFiltering(CType(oWindowEndTop, Window)) AndAlso oBottomWindowEndTop Is Nothing = False AndAlso CSSharedFunctions.CC_RunQASizedBasedFiltering(CType(oBottomWindowEndTop, Window))) Then
