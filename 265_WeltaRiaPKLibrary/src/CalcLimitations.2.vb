@@ -45,6 +45,7 @@ Partial Public Class CalcLimitations
         For intCounter = 0 To common.Windows.Count - 1
             If CSSharedFunctions.CC_IsByPartNumber(common.Windows(intCounter)) Then
                 strSellOverInternetFlag = CSSharedFunctions.GetQuestionCurrentBackEndValue(common.Windows(intCounter), "Part", "Part Resell", False, "")
+                Dim bolPriorInvalidPart As Boolean = bolInvalidPart
                 If strSellOverInternetFlag = "No" Then
                     bolInvalidPart = True
                 End If
@@ -56,7 +57,7 @@ Partial Public Class CalcLimitations
                             ' resell flag is "No". Keep this after the resell check so the reset
                             ' wins.
                             If common.Windows(intCounter).QuestionGroups.Item("Part").Questions.Item("Part Number").CurrentStringValue = "UNKNOWN" Then
-                                bolInvalidPart = False
+                                bolInvalidPart = bolPriorInvalidPart
                             End If
                             'description
                             If Not common.Windows(intCounter).QuestionGroups.Item("Part").Questions.Item("Part Description") Is Nothing Then
@@ -381,12 +382,12 @@ Partial Public Class CalcLimitations
             For Each mywin As Window In common.Windows
 
                 Dim stQuantity As Single = 0.0
-                If CSSharedFunctions.CC_IsStandAloneComponentPartsVinylExtrusion(mywin) Then
-                    stQuantity = mywin.QuestionGroups.Item("Vinyl Extrusion Component Parts").Questions.Item("Quantity").CurrentFloatValue
-                ElseIf CSSharedFunctions.CC_IsStandAloneComponentPartsAluminumExtrusion(mywin) Then
-                    stQuantity = mywin.QuestionGroups.Item("Extrusion Component Parts").Questions.Item("Quantity").CurrentFloatValue
+                If CSSharedFunctions.CC_IsStandAloneComponentPartsVinylExtrusion(common.Windows(i)) Then
+                    stQuantity = common.Windows(i).QuestionGroups.Item("Vinyl Extrusion Component Parts").Questions.Item("Quantity").CurrentFloatValue
+                ElseIf CSSharedFunctions.CC_IsStandAloneComponentPartsAluminumExtrusion(common.Windows(i)) Then
+                    stQuantity = common.Windows(i).QuestionGroups.Item("Extrusion Component Parts").Questions.Item("Quantity").CurrentFloatValue
                 Else
-                    stQuantity = mywin.QuestionGroups.Item("Component Parts").Questions.Item("Quantity").CurrentFloatValue
+                    stQuantity = common.Windows(i).QuestionGroups.Item("Component Parts").Questions.Item("Quantity").CurrentFloatValue
                 End If
 
                 ' On the Parts series, excluding the listed line types: vinyl extrusion profiles
@@ -658,7 +659,7 @@ Partial Public Class CalcLimitations
         Dim strLock As String
         For intCounter = 0 To common.Windows.Count - 1
 
-            strLock = CSSharedFunctions.GetQuestionCurrentBackEndValue(common.Windows(0), "Unit", "Component Part", True, "")
+            strLock = CSSharedFunctions.GetQuestionCurrentBackEndValue(common.Windows(intCounter), "Unit", "Component Part", True, "")
             If CSSharedFunctions.CC_IsComponentPartsHardware(common.Windows(intCounter)) Then
                 If strLock = "Multi Point Center Gear" Then
                     bolInvalidPart = True
@@ -674,7 +675,7 @@ Partial Public Class CalcLimitations
         bolInvalidPart = False
         For intCounter = 0 To common.Windows.Count - 1
 
-            strLock = CSSharedFunctions.GetQuestionCurrentBackEndValue(common.Windows(0), "Component Parts", "Door Hardware", True, "")
+            strLock = CSSharedFunctions.GetQuestionCurrentBackEndValue(common.Windows(intCounter), "Component Parts", "Door Hardware", True, "")
             If CSSharedFunctions.CC_IsComponentParts(common.Windows(intCounter)) Then
                 If strLock = "Multi-Point Lock" Then
                     bolInvalidPart = True
@@ -1289,7 +1290,7 @@ Partial Public Class CalcLimitations
                                     Dim valueField As String = column.ColumnName.ToString
                                     If valueField = "Profile Width" Then
                                         If Not IsDBNull(valueField = "Profile Width") Then
-                                            If dc(valueField).ToString <> "" Then
+                                            If strTempCustom = "" AndAlso dc(valueField).ToString <> "" Then
                                                 strTempCustom = dc(valueField).ToString
                                                 Exit For
                                             End If
