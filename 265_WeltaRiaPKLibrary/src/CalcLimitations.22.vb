@@ -75,7 +75,7 @@ Partial Public Class CalcLimitations
                     ' "Custom", compared case-sensitively. Calling this for any other note
                     ' question never blocks. And does not short-circuit, so both conditions
                     ' are always evaluated.
-                    If (strValue.Contains("/")) And (strNoteQuestion.Contains("Custom")) Then
+                    If (Not strValue Is Nothing AndAlso strValue.Contains("/")) And (strNoteQuestion.Contains("Custom")) Then
                         strErrorMessage = "The / character is not valid in the " & strNoteQuestion & " question."
                         oInvalidValueQuestion = oQuestion
                     End If
@@ -117,7 +117,7 @@ Partial Public Class CalcLimitations
             Dim oQuestion As WeltaRia.Question = oQuestionGroup.Questions(strNoteQuestion)
             If IsNothing(oQuestion) = False AndAlso oQuestion.Visible = True Then
                 Dim strValue As String = oQuestion.CurrentStringValue
-                If (strValue.Contains("/")) And (strNoteQuestion.Contains("Custom")) Then
+                If (Not strValue Is Nothing AndAlso strValue.Contains("/")) And (strNoteQuestion.Contains("Custom")) Then
                     strErrorMessage = "The / character is not valid in the " & strNoteQuestion & " question."
                     oInvalidValueQuestion = oQuestion
                 End If
@@ -158,7 +158,7 @@ Partial Public Class CalcLimitations
                     Dim oQuestion As WeltaRia.Question = oQuestionGroup.Questions(strNoteQuestion)
                     If IsNothing(oQuestion) = False AndAlso oQuestion.Visible = True Then
                         Dim strValue As String = oQuestion.CurrentStringValue
-                        If (strValue.Contains("/")) And (strNoteQuestion.Contains("Custom")) Then
+                        If (Not strValue Is Nothing AndAlso strValue.Contains("/")) And (strNoteQuestion.Contains("Custom")) Then
                             strErrorMessage = "The / character is not valid in the " & strNoteQuestion & " question."
                             oInvalidValueQuestion = oQuestion
                         End If
@@ -202,7 +202,7 @@ Partial Public Class CalcLimitations
                         Dim oQuestion As WeltaRia.Question = oGlass.Questions(strNoteQuestion)
                         If IsNothing(oQuestion) = False AndAlso oQuestion.Visible = True Then
                             Dim strValue As String = oQuestion.CurrentStringValue
-                            If (strValue.Contains("/")) And (strNoteQuestion.Contains("Custom")) Then
+                            If (Not strValue Is Nothing AndAlso strValue.Contains("/")) And (strNoteQuestion.Contains("Custom")) Then
                                 strErrorMessage = "The / character is not valid in the " & strNoteQuestion & " question."
                                 oInvalidValueQuestion = oQuestion
                             End If
