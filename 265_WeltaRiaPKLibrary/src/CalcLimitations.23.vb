@@ -561,8 +561,8 @@ Partial Public Class CalcLimitations
                     ruleGroupID = result.RatingRequirementGroupID
 
                     result.OverallRating = dr(4).ToString()
-                    result.NegativeDP = dr(5).ToString()
-                    result.PositiveDP = dr(6).ToString()
+                    result.PositiveDP = dr(5).ToString()
+                    result.NegativeDP = dr(6).ToString()
                     result.CertificationInfo = New CSSharedFunctions.CertificationInfoProperties(dr(7).ToString())
 
                     ' A new MaxRatingProperties is built for every row, but only the first one of
@@ -742,6 +742,7 @@ Partial Public Class CalcLimitations
 
             For i = 0 To common.Windows.Count - 1 Step 1
                 'Mod 1317
+                bGlassHeightOver = False
                 bIsDoubleHung = CSSharedFunctions.CC_IsDoubleHung(common.Windows(i))
                 bIsSingleHung = CSSharedFunctions.CC_IsSingleHung(common.Windows(i))
                 performance = CSSharedFunctions.GetQuestionCurrentBackEndValue(common.Windows(i), "Performance", "Performance", True, "")
