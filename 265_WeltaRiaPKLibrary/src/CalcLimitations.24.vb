@@ -102,8 +102,8 @@ Partial Public Class CalcLimitations
             End If
             Dim widthX = x.width
             Dim widthY = y.width
-            ' Under Ascending, width is never compared, so sizes are ordered by height alone.
-            If SortOrder = RatingSortOrder.Ascending OrElse widthX = widthY Then
+            ' Equal widths are ordered by height alone.
+            If widthX = widthY Then
                 'Sort next on height
                 If x.Height > y.Height Then
                     Return 1
@@ -113,15 +113,15 @@ Partial Public Class CalcLimitations
                 End If
                 Return 0
             End If
-            ' Descending puts the wider size first. None puts it last.
+            ' Descending puts the wider size first. None and Ascending put it last.
             If widthX > widthY Then
-                If SortOrder = RatingSortOrder.None Then
+                If SortOrder = RatingSortOrder.None OrElse SortOrder = RatingSortOrder.Ascending Then
                     Return 1
                 End If
                 Return -1
             End If
             'Width Y greater than width X
-            If SortOrder = RatingSortOrder.None Then
+            If SortOrder = RatingSortOrder.None OrElse SortOrder = RatingSortOrder.Ascending Then
                 Return -1
             End If
             Return 1
