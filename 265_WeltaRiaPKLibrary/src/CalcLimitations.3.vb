@@ -80,6 +80,8 @@ Partial Public Class CalcLimitations
         blnlimit = False
         For k As Integer = 0 To common.Windows.Count - 1
             Dim strRadialFactor As Single
+            blnsizes = False
+            blnlimit = False
             Dim blnCasement As Boolean
             blnDouble = CC_IsDoubleHungStudio(common.Windows(k))
             blnSingle = CC_IsSingleHungStudio(common.Windows(k))
@@ -487,11 +489,11 @@ Partial Public Class CalcLimitations
                                     ' side of 49.6. Half rounds fail on any return other than S,
                                     ' while quarter rounds fail only when the returned side
                                     ' matches the facing.
-                                    If drop < common.Windows(k).Height * 0.62 And Not strReturn = "S" And CC_IsHalfRound(CType(common.Windows(0), Window)) Then
+                                    If drop < common.Windows(k).Height * 0.62 And Not strReturn = "S" And CC_IsHalfRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
-                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "L" And common.Windows(k).Facing = FacingTypes.Left And CC_IsQuarterRound(CType(common.Windows(0), Window)) Then
+                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "L" And common.Windows(k).Facing = FacingTypes.Left And CC_IsQuarterRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
-                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "R" And common.Windows(k).Facing = FacingTypes.Right And CC_IsQuarterRound(CType(common.Windows(0), Window)) Then
+                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "R" And common.Windows(k).Facing = FacingTypes.Right And CC_IsQuarterRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
                                     End If
 
@@ -499,11 +501,11 @@ Partial Public Class CalcLimitations
 
                                     strReturn = PK_LookupAttribute(common.Windows(k), "202", strHinging, strSidelite, strUnitOper)
 
-                                    If drop < common.Windows(k).Height * 0.62 And strReturn = "L" And CC_IsHalfRound(CType(common.Windows(0), Window)) Then
+                                    If drop < common.Windows(k).Height * 0.62 And strReturn = "L" And CC_IsHalfRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
-                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "L" And common.Windows(k).Facing = FacingTypes.Left And CC_IsQuarterRound(CType(common.Windows(0), Window)) Then
+                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "L" And common.Windows(k).Facing = FacingTypes.Left And CC_IsQuarterRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
-                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "R" And common.Windows(k).Facing = FacingTypes.Right And CC_IsQuarterRound(CType(common.Windows(0), Window)) Then
+                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "R" And common.Windows(k).Facing = FacingTypes.Right And CC_IsQuarterRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
                                     End If
 
@@ -511,11 +513,11 @@ Partial Public Class CalcLimitations
 
                                     strReturnRight = PK_LookupAttribute(common.Windows(k), "202", strHinging, strSidelite, strUnitOper)
 
-                                    If drop < common.Windows(k).Height * 0.62 And strReturnRight = "R" And CC_IsHalfRound(CType(common.Windows(0), Window)) Then
+                                    If drop < common.Windows(k).Height * 0.62 And strReturnRight = "R" And CC_IsHalfRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
-                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturnRight = "L" And common.Windows(k).Facing = FacingTypes.Left And CC_IsQuarterRound(CType(common.Windows(0), Window)) Then
+                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturnRight = "L" And common.Windows(k).Facing = FacingTypes.Left And CC_IsQuarterRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
-                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturnRight = "R" And common.Windows(k).Facing = FacingTypes.Right And CC_IsQuarterRound(CType(common.Windows(0), Window)) Then
+                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturnRight = "R" And common.Windows(k).Facing = FacingTypes.Right And CC_IsQuarterRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
                                     End If
 
@@ -535,11 +537,11 @@ Partial Public Class CalcLimitations
 
                                     ' Inswing quarter rounds pair each L or R return with the
                                     ' opposite facing, which mirrors the outswing table above.
-                                    If drop < common.Windows(k).Height * 0.62 And Not strReturn = "S" And CC_IsHalfRound(CType(common.Windows(0), Window)) Then
+                                    If drop < common.Windows(k).Height * 0.62 And Not strReturn = "S" And CC_IsHalfRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
-                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "R" And common.Windows(k).Facing = FacingTypes.Left And CC_IsQuarterRound(CType(common.Windows(0), Window)) Then
+                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "R" And common.Windows(k).Facing = FacingTypes.Left And CC_IsQuarterRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
-                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "L" And common.Windows(k).Facing = FacingTypes.Right And CC_IsQuarterRound(CType(common.Windows(0), Window)) Then
+                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "L" And common.Windows(k).Facing = FacingTypes.Right And CC_IsQuarterRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
                                     End If
 
@@ -547,11 +549,11 @@ Partial Public Class CalcLimitations
 
                                     strReturn = PK_LookupAttribute(common.Windows(k), "202", strHinging, strSidelite, strUnitOper)
 
-                                    If drop < common.Windows(k).Height * 0.62 And strReturn = "R" And CC_IsHalfRound(CType(common.Windows(0), Window)) Then
+                                    If drop < common.Windows(k).Height * 0.62 And strReturn = "R" And CC_IsHalfRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
-                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "R" And common.Windows(k).Facing = FacingTypes.Left And CC_IsQuarterRound(CType(common.Windows(0), Window)) Then
+                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "R" And common.Windows(k).Facing = FacingTypes.Left And CC_IsQuarterRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
-                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "L" And common.Windows(k).Facing = FacingTypes.Right And CC_IsQuarterRound(CType(common.Windows(0), Window)) Then
+                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturn = "L" And common.Windows(k).Facing = FacingTypes.Right And CC_IsQuarterRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
                                     End If
 
@@ -559,11 +561,11 @@ Partial Public Class CalcLimitations
 
                                     strReturnRight = PK_LookupAttribute(common.Windows(k), "202", strHinging, strSidelite, strUnitOper)
 
-                                    If drop < common.Windows(k).Height * 0.62 And strReturnRight = "L" And CC_IsHalfRound(CType(common.Windows(0), Window)) Then
+                                    If drop < common.Windows(k).Height * 0.62 And strReturnRight = "L" And CC_IsHalfRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
-                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturnRight = "R" And common.Windows(k).Facing = FacingTypes.Left And CC_IsQuarterRound(CType(common.Windows(0), Window)) Then
+                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturnRight = "R" And common.Windows(k).Facing = FacingTypes.Left And CC_IsQuarterRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
-                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturnRight = "L" And common.Windows(k).Facing = FacingTypes.Right And CC_IsQuarterRound(CType(common.Windows(0), Window)) Then
+                                    ElseIf drop < common.Windows(k).Height * 0.62 And strReturnRight = "L" And common.Windows(k).Facing = FacingTypes.Right And CC_IsQuarterRound(CType(common.Windows(k), Window)) Then
                                         blnlimit = True
                                     End If
 
@@ -622,7 +624,7 @@ Partial Public Class CalcLimitations
                                 strU2 = CSng(sging.Length)
 
                                 ' These three models need a 3-inch short side. All others need 2.
-                                If (strU2 < 3) And (strModel2 = "Majesta" Or strModel2 = "Magnum" Or strModel2 = "Old World") Then
+                                If (strU2 < 3) And (strModel2 = "Majesta" Or strModel2 = "Magnum" Or strModel2 = "Old World Classic") Then
                                     strMsg2 = "Upper Glass must have a minimum 3"" Short Side to allow the bottom sash to be installed properly."
                                     blnlimit = True
                                 ElseIf (strU2 < 2) Then
