@@ -124,7 +124,7 @@ Partial Public Class CalcLimitations
                         strLimitationDetails = "Screen size is greater than 47 3/64"" x 93 11/16"" maximum allowed."
                         AddWindowLimitation_Sizing_Overrideable(strLimitationDetails, common, strOverrideSize)
                     End If
-                    If common.Windows(intWindowIndex).width < 1795 / 64 Or common.Windows(intWindowIndex).height < 739 / 16 Then
+                    If common.Windows(intWindowIndex).width < 1795 / 64 Or common.Windows(intWindowIndex).height < 747 / 16 Then
                         strLimitationDetails = "Screen size is smaller than 28 3/64"" x 46 11/16"" minimum allowed."
                         AddWindowLimitation_Sizing_Overrideable(strLimitationDetails, common, strOverrideSize)
                     End If
@@ -310,7 +310,7 @@ Partial Public Class CalcLimitations
                     bIsScreenHardwareLimit = True
                     strLimitationDetails = "Retractable Screen is only available with 5-1/16"" or greater jamb depth."
                     Exit For
-                ElseIf (strModel.Contains("Push Out")) And strSeries <> "Ultra Series" And sngJambDepth < 5.625 And restrictionScrType.Contains("Retractable") Then
+                ElseIf (strModel.Contains("Push Out")) And strSeries <> "Ultra Series" And sngJambDepth < 5.75 And restrictionScrType.Contains("Retractable") Then
                     bIsScreenHardwareLimit = True
                     strLimitationDetails = "Retractable Screen is only available with 5-3/4"" or greater jamb depth."
                     Exit For
