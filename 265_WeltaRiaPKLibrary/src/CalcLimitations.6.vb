@@ -324,7 +324,8 @@ Partial Public Class CalcLimitations
         For i As Integer = 0 To common.Windows.Count - 1
             If CSSharedFunctions.CC_IsInteriorDoor(common.Windows(i)) Then
                 ' The panel count is read only when both the parent window set and the layout
-                ' question exist. Otherwise the variable keeps its previous value.
+                ' question exist. Otherwise the door is taken as a single panel.
+                sngPanelsWide = 1
                 If common.Windows(i).ParentWindowset IsNot Nothing AndAlso common.Windows(i).ParentWindowset.LayoutQuestions("Number of Panels Wide") IsNot Nothing Then
                     sngPanelsWide = common.Windows(i).ParentWindowset.LayoutQuestions("Number of Panels Wide").CurrentFloatValue
                 End If
@@ -373,16 +374,14 @@ Partial Public Class CalcLimitations
                             strGlassType = CSSharedFunctions.GetQuestionCurrentBackEndValue(common.Windows(i).SubUnits(0), "Glass", "Glass Type", True, "")
                             objGlassWeight = CSSharedFunctions.CustomValue("CalculateGlassWeight", Nothing, common.Windows(i).SubUnits(0))
                             ' The glass weight is an Object and is compared late-bound. The
-                            ' loop stops at the first Evo venting window that matches either
-                            ' branch. If a custom-glass window comes before a heavy
-                            ' standard-glass one, only the note is raised, not the overridable
-                            ' limit.
+                            ' loop stops at the first Evo venting window with standard glass
+                            ' over the limit. Custom-glass windows met before it raise the note
+                            ' and the scan goes on.
                             If objGlassWeight > 65 And strGlassType <> "Custom" Then
                                 blnIsTooBig = True
                                 Exit For
                             ElseIf strGlassType = "Custom" Then
                                 blnNoScreens = True
-                                Exit For
                             End If
                         End If
                     End If
@@ -402,9 +401,9 @@ Partial Public Class CalcLimitations
         blnIsTooBig = False
         'Latitude
         For i As Integer = 0 To common.Windows.Count - 1
-            ' Only Latitude Series double or single hung units are weighed, using the first
-            ' window's series name.
-            If (CSSharedFunctions.CC_IsDoubleHung(common.Windows(i)) Or CSSharedFunctions.CC_IsSingleHung(common.Windows(i))) And strClientSeriesName = "Latitude Series" Then
+            ' Only Latitude Series double or single hung units are weighed, using each
+            ' window's own series name.
+            If (CSSharedFunctions.CC_IsDoubleHung(common.Windows(i)) Or CSSharedFunctions.CC_IsSingleHung(common.Windows(i))) And common.Windows(i).SeriesName.ToString = "Latitude Series" Then
                 objLatitudeTopSashWeight = CSSharedFunctions.CustomValue("CalculateTopSashWeight", Nothing, common.Windows(i))
                 objLatitudeBottomSashWeight = CSSharedFunctions.CustomValue("CalculateBottomSashWeight", Nothing, common.Windows(i))
                 ' The 54.99 threshold means a weight of exactly 55.0 is flagged and 54.99 is
@@ -430,7 +429,7 @@ Partial Public Class CalcLimitations
             ' setting of the window that went over 80 lbs. That window alone decides between
             ' the overridable and the hard sizing limit.
             NoScreens_Overrideable = CSSharedFunctions.CC_IsOverrideForgentLimits(common.Windows(i))
-            If (CSSharedFunctions.CC_IsDoubleHung(common.Windows(i)) Or CSSharedFunctions.CC_IsSingleHung(common.Windows(i))) And strClientSeriesName = "Forgent Series" Then
+            If (CSSharedFunctions.CC_IsDoubleHung(common.Windows(i)) Or CSSharedFunctions.CC_IsSingleHung(common.Windows(i))) And common.Windows(i).SeriesName.ToString = "Forgent Series" Then
                 objForgentTopSashWeight = CSSharedFunctions.CustomValue("CalculateTopSashWeight", Nothing, common.Windows(i))
                 objForgentBottomSashWeight = CSSharedFunctions.CustomValue("CalculateBottomSashWeight", Nothing, common.Windows(i))
                 ' The test is strictly greater, so a sash of exactly 80 lbs passes.
