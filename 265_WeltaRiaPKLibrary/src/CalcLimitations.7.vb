@@ -346,7 +346,7 @@ Partial Public Class CalcLimitations
                             ' Skips comparing the unit with itself.
                             If oWin Is oWin2 = False Then
                                 If CC_IsCornerOnLeftSide(oWin2) Then
-                                    If CC_IsBoxedCornerMull(oWin) = False Then
+                                    If CC_IsBoxedCornerMull(oWin2) = False Then
                                         sOtherValue = GetQuestionCurrentBackEndValue(oWin2, "Unit", "Stop Profile")
                                         If sMyValue <> sOtherValue Then
                                             bLimitationTriggered = True
