@@ -159,6 +159,7 @@ Partial Public Class CalcLimitations
                 Dim strEccDLBarColor As String = GetQuestionCurrentBackEndValue(common.Windows(J), "Species-Finish-Color", "Exterior Coating Divided Lite Bar Color", True)
                 Dim strExteriorCoating As String = GetQuestionCurrentBackEndValue(common.Windows(J), "Species-Finish-Color", "Exterior Coating", True)
                 If strExteriorCoating = "Yes" Then
+                    intECC = 0
 
                     ' "None" is treated the same as an empty answer, meaning no color was chosen.
                     If strEccFrameColor <> "None" And strEccFrameColor <> "" Then
@@ -675,6 +676,8 @@ Partial Public Class CalcLimitations
                 Dim strScreenColor_Y As String = GetQuestionCurrentBackEndValue(common.Windows(J), "Species-Finish-Color", "Screen Color", True)
                 ExtensionJambStainFinish = False
                 ClayRusticAdded = False
+                Dim blnHwPrior As Boolean = PrintedWithin
+                Dim blnScreenPrior As Boolean = HardMsg
                 Dim strHardAccUnitColor_Y As String = strESColor_H
                 Dim strHardAccUnitColor_Y2 As String = strESColor_H
                 ' An Exterior Coating Color covers both frame and sash, so it replaces the
@@ -793,6 +796,8 @@ Partial Public Class CalcLimitations
                         End If
                     End If
                 End If
+                PrintedWithin = PrintedWithin Or blnHwPrior
+                HardMsg = HardMsg Or blnScreenPrior
             Next
         End If
 
@@ -1104,7 +1109,7 @@ Partial Public Class CalcLimitations
                     End If
 
 
-                    If strJA_H_1614 = ans_21.StringValue And strIntSpecies_K_1612 = "Visible Interior" Then
+                    If ans_21 IsNot Nothing AndAlso strJA_H_1614 = ans_21.StringValue And strIntSpecies_K_1612 = "Visible Interior" Then
                         PrintedWithin = True
                         Exit For
                     End If
@@ -1190,7 +1195,7 @@ Partial Public Class CalcLimitations
                 Dim strProductType As String = GetQuestionCurrentBackEndValue(common.Windows(J), "Unit", "Component Part Type", True)
                 Dim blnVisInt As Boolean = CC_RunFentechBOM(common.Windows(J))
                 Dim blnMooseman As Boolean
-                Dim dblNumPanel As Single
+                Dim dblNumPanel As Single = 0
                 If Not common.Windows(J).ParentWindowset Is Nothing Then
                     If Not common.Windows(J).ParentWindowset.LayoutQuestions("Number of Panels Wide") Is Nothing Then
                         dblNumPanel = common.Windows(J).ParentWindowset.LayoutQuestions("Number of Panels Wide").CurrentFloatValue
