@@ -141,7 +141,7 @@ Partial Public Class Description
                 Case "Unit ID", _
                 "U-Value", "SHGC", "VT", "CR", "NFRC CPD #", "ES S Zone", _
                 "ES S/C Zone", "ES N/C Zone", "ES N Zone", "Canada ES", _
-                "Canada ER", "Metric U-Value", "ES Door N & N/C", _
+                "Canada ER", "Metric U-Value", "ES Door N & N/C Zones", _
                 "ES Door All 50 States"
                     ratingDef.Visibility = PerformanceRatingDefinitionVisibility.Glass
             End Select
