@@ -606,9 +606,9 @@ Partial Public Class Description
                             ElseIf sSeries = "Classic Series" Then
                                 strC5 = "CTSL!"
                             ElseIf sSeries = "VistaLuxe Collection" Then
-                                ' VistaLuxe triple and quad sliders return codes whose text
-                                ' differs in form from the other series.
-                                strC5 = "VTSL!'"
+                                ' VistaLuxe triple and quad sliders return codes of the same
+                                ' form as the other series.
+                                strC5 = "VTSL!"
                             End If
 
                         Case "Quad Sliding Window"
@@ -620,7 +620,7 @@ Partial Public Class Description
                             ElseIf sSeries = "Classic Series" Then
                                 strC5 = "CQSL!"
                             ElseIf sSeries = "VistaLuxe Collection" Then
-                                strC5 = "VQSL!'"
+                                strC5 = "VQSL!"
                             End If
 
                         Case "Tilt-Turn"
