@@ -303,8 +303,9 @@ Partial Public Class Description
                                 ' other parts found in the item master take 1 day.
                                 If Not dr.Item("Planner") Is Nothing AndAlso dr.Item("Planner").ToString.StartsWith("PTO") Then
                                     Dim dtVendorPart As DataTable = BOM_GetDefaultVedorPartLocationFromItemMasters(CType(Me, VSAPKLibrary).LibraryObject, partNumber)
-                                    Dim drVendorPart As DataRow = dtVendorPart.Rows(0)
-                                    If Not drVendorPart.Item("LeadTime") Is Nothing AndAlso Not IsDBNull(drVendorPart.Item("LeadTime")) AndAlso IsNumeric(drVendorPart.Item("LeadTime")) Then
+                                    Dim drVendorPart As DataRow = Nothing
+                                    If dtVendorPart.Rows.Count > 0 Then drVendorPart = dtVendorPart.Rows(0)
+                                    If Not drVendorPart Is Nothing AndAlso Not drVendorPart.Item("LeadTime") Is Nothing AndAlso Not IsDBNull(drVendorPart.Item("LeadTime")) AndAlso IsNumeric(drVendorPart.Item("LeadTime")) Then
                                         CompVendorLeadtime = CInt(drVendorPart.Item("LeadTime"))
                                     Else
                                         CompVendorLeadtime = 2
