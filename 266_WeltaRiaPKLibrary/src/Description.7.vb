@@ -120,7 +120,7 @@ Partial Public Class Description
 						' The Nothing check must come before Visible. A missing or hidden
 						' question leaves the division type blank, which also suppresses the
 						' grille app questions.
-						If tmpGlass.Questions("Grille Division Type") IsNot Nothing AndAlso tmpGlass.Questions("Grille Division Type").Visible = True Then
+						If tmpGlass.Questions("Grille Division Type") IsNot Nothing AndAlso tmpGlass.Questions("Grille Division Type").Visible = True AndAlso tmpGlass.Questions("Grille Division Type").CurrentAnswer IsNot Nothing Then
 							GrilleDivisionType = tmpGlass.Questions("Grille Division Type").CurrentAnswer.BackendName
 						End If
 
@@ -464,6 +464,9 @@ Partial Public Class Description
 							End If
 							If Desc_QAList_PerWindow.Item(descriptionCount).AnswerText = "" And atLeastOneAnswer = False Then
 								Continue For
+							End If
+							If Desc_QAList_PerWindow.Item(descriptionCount).AnswerText <> "" Then
+								atLeastOneAnswer = True
 							End If
 
 							' Answer-only entries are appended bare. All others are written as
