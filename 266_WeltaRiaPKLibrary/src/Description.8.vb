@@ -58,7 +58,7 @@ Partial Public Class Description
                     oNewQAInfo.QuestionText = oQuestion.DisplayName
                     Select Case oQuestion.QuestionType
                         Case QuestionTypes.pvtDropdown, QuestionTypes.pvtDropdownNoDefault
-                            oNewQAInfo.AnswerText = oQuestion.CurrentAnswer.DisplayName
+                            If oQuestion.CurrentAnswer IsNot Nothing Then oNewQAInfo.AnswerText = oQuestion.CurrentAnswer.DisplayName
                         Case QuestionTypes.pvtString
                             oNewQAInfo.AnswerText = oQuestion.CurrentStringValue
                         Case QuestionTypes.pvtNumeric
@@ -144,7 +144,7 @@ Partial Public Class Description
                 dsCurTR = Me.LibraryObject.PropertyBag.Item(strQuery)
             Else
                 dsCurTR = oDataLayer.ExecuteQuery(strQuery)
-                Me.LibraryObject.PropertyBag.Add(strQuery, dsCurTR)
+                If Me.LibraryObject.PropertyBag IsNot Nothing Then Me.LibraryObject.PropertyBag.Add(strQuery, dsCurTR)
             End If
             If dsTR Is Nothing Then
                 dsTR = dsCurTR
