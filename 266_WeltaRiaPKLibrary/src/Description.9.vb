@@ -61,7 +61,9 @@ Partial Public Class Description
         Dim strLiteDivisionsResponse As String = ""
         If Not oGlass.Questions.Item("Grille Division Type") Is Nothing Then
             If oGlass.Questions.Item("Grille Division Type").Visible Then
-                strLiteDivisionsResponse = oGlass.Questions.Item("Grille Division Type").CurrentAnswer.BackendName
+                If Not oGlass.Questions.Item("Grille Division Type").CurrentAnswer Is Nothing Then
+                    strLiteDivisionsResponse = oGlass.Questions.Item("Grille Division Type").CurrentAnswer.BackendName
+                End If
             End If
         End If
 
