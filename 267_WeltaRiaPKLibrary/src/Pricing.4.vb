@@ -164,12 +164,11 @@ Partial Public Class Pricing
             blnIsLooseAnodizedDarkBronzeSillProfile = CSSharedFunctions.CC_IsLooseAnodizedDarkBronzeSillProfile(objWindow)
             bolIsUserOnDevServer = CSSharedFunctions.CC_IsUserOnDevServer(objWindow)
 
-            ' An answer of "Yes" to the internal No Charge question leaves the whole routine with
-            ' Exit Sub rather than moving to the next unit. Every window after this one in
-            ' m_Common.Windows is then skipped as well, and no Base Charge Info is written for any
-            ' of them.
+            ' An answer of "Yes" to the internal No Charge question skips this unit and moves on
+            ' to the next one. No Base Charge Info is written for this unit; the windows after it
+            ' in m_Common.Windows are still handled.
             If strBaseValueNoCharge = "Yes" Then
-                Exit Sub
+                Continue For
             End If
 
             '*Bradedor PB7 and PB8 part number translation
@@ -569,9 +568,10 @@ Partial Public Class Pricing
                     ' even when an extrusion colour is set.
                     If strExtrusionFinishColor <> "" And Not blnIsLooseAnodizedDarkBronzeSillProfile Then
 
-                        ' This can only switch the chart to "2012 70%"; it never sets it back to
-                        ' "-". A chart already raised by the exterior finish at the top of this
-                        ' block stays raised for the extrusion lookup.
+                        ' The chart is recomputed from the extrusion finish type, so a chart
+                        ' raised by the exterior finish at the top of this block does not carry
+                        ' over to the extrusion lookup.
+                        strExteriorChart = "-"
                         If strExtrusionFinishType = "70% Fluoropolymer" And Not (strBaseCatalog = "2007" Or strBaseCatalog = "2011") Then
                             strExteriorChart = "2012 70%"
                         End If
@@ -1813,6 +1813,7 @@ Partial Public Class Pricing
                     strInteriorSashColorMulls = CSSharedFunctions.GetQuestionCurrentBackEndValue(objWindow, "Species-Finish-Color", "Interior Sash Color", True, "")
                     strInteriorColorMulls = CSSharedFunctions.GetQuestionCurrentBackEndValue(objWindow, "Species-Finish-Color", "Interior Color", True, "")
 
+                    strCoatingCodeUsed = ""
                     If strMatchAllInterior = "Yes" Then
                         strCoatingCodeUsed = CommonConstants.PK_LookupAttribute(objWindow, "166", strInteriorColorMulls, strInteriorSashFinishType, "-")
                     ElseIf strInteriorSashColorMulls.Contains("Custom") Then
@@ -1877,6 +1878,7 @@ Partial Public Class Pricing
 
                     ' The same matching rule as the sash: match all prices the overall interior
                     ' colour, otherwise only a custom frame colour is looked up.
+                    strCoatingCodeUsed = ""
                     If strMatchAllInteriorFrame = "Yes" Then
                         strCoatingCodeUsed = CommonConstants.PK_LookupAttribute(objWindow, "166", strInteriorColorFrameMulls, strInteriorFrameFinishType, "-")
                     ElseIf strInteriorFrameColorMulls.Contains("Custom") Then
@@ -2248,10 +2250,12 @@ Partial Public Class Pricing
                             ' The answers come from the sub-unit, but the lookup runs against the
                             ' parent window.
                             strCoatingCodeUsed = CommonConstants.PK_LookupAttribute(objWindow, "166", strSpandrelType, strGlassType2, "-")
-                            objNameValue = New clsNameValue
-                            objNameValue.Name = strCoatingCode & strCoatingCodeUsed & pBaseCharges
-                            objNameValue.Value = "1"
-                            m_Common.ExtraFields.Add(objNameValue)
+                            If strCoatingCodeUsed <> "" Then
+                                objNameValue = New clsNameValue
+                                objNameValue.Name = strCoatingCode & strCoatingCodeUsed & pBaseCharges
+                                objNameValue.Value = "1"
+                                m_Common.ExtraFields.Add(objNameValue)
+                            End If
                         End If
                         strBaseField = "Base Charge Type:Spandrel Glass"
                         strBaseValueSpandrel = "Spandrel Glass Type:" & strSpandrelType
