@@ -174,8 +174,11 @@ Partial Public Class Pricing
         Dim success As Boolean = True
         Try
             Dim objWriter As New System.IO.StreamWriter(strFileDirName, bAppend)
-            objWriter.WriteLine(text)
-            objWriter.Close()
+            Try
+                objWriter.WriteLine(text)
+            Finally
+                objWriter.Close()
+            End Try
             objWriter = Nothing
         Catch
             success = False
