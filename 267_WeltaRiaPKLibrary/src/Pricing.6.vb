@@ -184,7 +184,7 @@ Partial Public Class Pricing
                         ' With an FSC option selected, TEUTONIC2020 is taken only when its value
                         ' prints as "0.54". Otherwise there is no Exit For, and later codes in the
                         ' list can still match.
-                        If (bIsFSCOptionSelected = True And dsc.Value.ToString = "0.54") Or (bIsFSCOptionSelected = False) Then
+                        If (bIsFSCOptionSelected = True And Convert.ToString(dsc.Value, System.Globalization.CultureInfo.InvariantCulture) = "0.54") Or (bIsFSCOptionSelected = False) Then
                             oC.AddDiscount(dsc.Name, CSng(sPrice * dsc.Value), True)
                             DiscountPrice = sPrice - (sPrice * dsc.Value)
                             bFirstDiscount = True
