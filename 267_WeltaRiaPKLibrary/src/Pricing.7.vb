@@ -176,7 +176,8 @@ Partial Public Class Pricing
 
                         'Figure out the Grille Division Type
                         If Not gl.Questions("Grille Division Type") Is Nothing AndAlso
-                           gl.Questions("Grille Division Type").Visible = True Then
+                           gl.Questions("Grille Division Type").Visible = True AndAlso
+                           Not gl.Questions("Grille Division Type").CurrentAnswer Is Nothing Then
                             ' Read only while the question is visible. A hidden question leaves
                             ' the answer empty, which turns validation off further down.
                             ACurrentGrilleDivisionTypeAnswer = gl.Questions("Grille Division Type").CurrentAnswer.DisplayName
@@ -345,6 +346,7 @@ Partial Public Class Pricing
 
                         'Figure out Sidelite locations if it is invisible for one way sidelites
                         If Not gl.Questions("Number Wide") Is Nothing AndAlso
+                            Not gl.Questions("Number High") Is Nothing AndAlso
                             gl.Questions("Number High").Visible = False Then
                             ' Reached only while Number High is hidden. Otherwise
                             ' intNumWideSelected stays 0 and adds nothing to the quarter-round,
