@@ -459,7 +459,7 @@ SkipIt:
                             Dim BPT2_partnumber As String = pt.ID
 
                             'check to see if a part is a aluminum extrusion or a mill part is the same as the wood 
-                            If GetInstructionValues(pt.Instructions("Part Class")) = "Aluminum Extrusion" And GetInstructionValues(pt.Instructions("Profile")) = BPT2_partnumber Then
+                            If GetInstructionValues(pt.Instructions("Part Class")) = "Aluminum Extrusion" And GetInstructionValues(pt.Instructions("Profile")) = BPT2_partnumber AndAlso Common.Windows.Count > 0 Then
                                 Dim ksp As New MultilevelBomPartList
                                 ksp.Add(pt)
                                 LookupTrackpointValue_PaintedExtrusionID(Common, Common.Windows(0), ksp, oAssembly)
@@ -496,7 +496,7 @@ SkipIt:
                                         ' Only a waste factor of exactly 79 sets waste123_wood,
                                         ' which takes the part out of the cut-length alternative
                                         ' of the machine test below.
-                                        If Not rr Is Nothing AndAlso Not rr("WasteFactor") Is Nothing AndAlso rr("WasteFactor") = 79 Then
+                                        If Not rr Is Nothing AndAlso Not rr("WasteFactor") Is Nothing AndAlso Not IsDBNull(rr("WasteFactor")) AndAlso rr("WasteFactor") = 79 Then
                                             waste123_wood = True
                                         End If
                                     Next
@@ -901,7 +901,7 @@ SkipIt:
                             'HERE IS WHERE WE PLACE THE ROUTINGS THAT WE WANTTO KEEP THE PARTS ON NOT DEPEND UPON GOING TO BOM EDITOR AND ADDING IT MANUALLY
                             If Not BOM_CheckRouteCodeExist(oAssembly, "Bradedor Components Packaging") And Not IsRadiusDirectSet And Not IsRadiusDoor Then
                                 'if vinyl is ever going loose in the future add 1196W
-                                If Common.CategoryCode = "Vinyl Parts" Then
+                                If Common.CategoryCode = "Vinyl Parts" AndAlso Common.Windows.Count > 0 Then
                                     ' The assembly routing is set to the filtered list before the
                                     ' 1196W script runs and is read back afterwards. The script
                                     ' therefore works on the filtered stations, and the packaging
@@ -1007,7 +1007,7 @@ SkipIt:
                             If Not IsRadiusDirectSet And Not IsRadiusDoor And Not UseLooseSaddleLogc And Not Is2x2Product And Not IsCE_VLExtension And Not IsBayExtension Then
                                 ' Vivante units take the route in the Else branch and skip the
                                 ' releasing view, display and paint cleanup steps.
-                                If Not CC_IsVivante(oMainCommon.Windows(0)) Then
+                                If Not (oMainCommon.Windows.Count > 0 AndAlso CC_IsVivante(oMainCommon.Windows(0))) Then
                                     BOM_AddRouteCodes(newRouting, "Bradedor Bundling", 147, 0, 0)
                                     AddNewAssembyInstruction(oAssembly, "Leadtime Bradedor Bundling", 1)
 
