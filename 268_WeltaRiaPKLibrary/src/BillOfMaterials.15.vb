@@ -234,7 +234,7 @@ Partial Public Class BillOfMaterials
                         sPartID = oPart.ID
                         ' Only extrusions whose profile equals their part ID get the painted
                         ' extrusion lookup.
-                        If GetInstructionValues(oPart.Instructions("Part Class")) = "Aluminum Extrusion" And GetInstructionValues(oPart.Instructions("Profile")) = sPartID Then
+                        If GetInstructionValues(oPart.Instructions("Part Class")) = "Aluminum Extrusion" And GetInstructionValues(oPart.Instructions("Profile")) = sPartID AndAlso Common.Windows.Count > 0 Then
                             Dim oTrackpointPartList As New TormeVex.MultilevelBomPartList
                             oTrackpointPartList.Add(oPart)
                             LookupTrackpointValue_PaintedExtrusionID(Common, Common.Windows.Item(0), oTrackpointPartList, oAssembly)
@@ -278,7 +278,7 @@ Partial Public Class BillOfMaterials
                                         ' a pick list. That keeps it out of the cut-length
                                         ' branch of the wood-part test unless one of the Or
                                         ' terms there applies.
-                                        If Not drItemMatsers("WasteFactor") Is Nothing AndAlso drItemMatsers("WasteFactor") = 79 Then
+                                        If Not drItemMatsers("WasteFactor") Is Nothing AndAlso Not IsDBNull(drItemMatsers("WasteFactor")) AndAlso drItemMatsers("WasteFactor") = 79 Then
                                             bExtrusionNeedsPicklist = True
                                         End If
                                     End If
@@ -703,7 +703,7 @@ Partial Public Class BillOfMaterials
                     AddNewAssembyInstruction(oAssembly, "1072K - Container Label", oAssembly.Name)
                     ' Add Packaging route to subassemblies
                     If Not CSSharedFunctions.BOM_CheckRouteCodeExist(oAssembly, "Bradedor Components Packaging") And Not ShipFromRadiusDirectSetDepartment And Not ShipFromRadiusDoorsDepartment Then
-                        If Common.CategoryCode = "Vinyl Parts" Then
+                        If Common.CategoryCode = "Vinyl Parts" AndAlso Common.Windows.Count > 0 Then
                             ' The filtered list is assigned first so the library function sees
                             ' and edits the same routing. Reading it back afterwards keeps its
                             ' changes, which the final assignment below would otherwise
@@ -817,7 +817,7 @@ Partial Public Class BillOfMaterials
                         ' When CC_IsVivante is true, the bundling route, its releasing views
                         ' and display handling are replaced by the single master route in the
                         ' Else branch.
-                        If Not CSSharedFunctions.CC_IsVivante(oMainCommon.Windows(0)) Then
+                        If Not (oMainCommon.Windows.Count > 0 AndAlso CSSharedFunctions.CC_IsVivante(oMainCommon.Windows(0))) Then
                             CSSharedFunctions.BOM_AddRouteCodes(AllLooseAssemblyPartsRouting, "Bradedor Bundling", 147, 0, 0)
                             AddNewAssembyInstruction(oAssembly, "Leadtime Bradedor Bundling", 1)
 
