@@ -168,7 +168,7 @@ Partial Public Class BillOfMaterials
 
                     If Not oPart.Instructions("Quantity") Is Nothing And _
                        Not oSimilarPart.Instructions("Quantity") Is Nothing Then
-                        If IsNumeric(oPart.Instructions("Quantity")) And IsNumeric(oSimilarPart.Instructions("Quantity")) Then
+                        If IsNumeric(oPart.Instructions("Quantity").Value) And IsNumeric(oSimilarPart.Instructions("Quantity").Value) Then
                             oPart.Instructions("Quantity").Value = CSng(oPart.Instructions("Quantity").Value) + CSng(oSimilarPart.Instructions("Quantity").Value)
                         End If
                     End If
