@@ -160,7 +160,7 @@ Partial Public Class BillOfMaterials
                             ' strSpecies collects routing IDs joined by "/", so a routing shared
                             ' by several source assemblies is added once. After IDs 12 and 40 it
                             ' reads "12/40/".
-                            If Not strSpecies.Contains(oRoute.ID) Then
+                            If Not ("/" & strSpecies).Contains("/" & oRoute.ID & "/") Then
                                 colRoutings.Add(oRoute)
                                 strSpecies &= oRoute.ID & "/"
                             End If
