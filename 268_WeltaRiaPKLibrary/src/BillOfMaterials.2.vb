@@ -600,6 +600,13 @@ Partial Public Class BillOfMaterials
 				' in the list.
 				CreateGlassAssemblies(oWindow, UnitBOM, m_lBOM)
 
+				If sProductName = "Pivot Door" Then
+					Dim BOMPivotKit As New MultilevelBom("Pivot Hardware Kit", 1.0F)
+					If ValidateAssembly(oWindow, sProductName, BOMPivotKit, "Pivot Hardware Kit") Then
+						m_lBOM.Add(BOMPivotKit)
+					End If
+				End If
+
 			' Panels 1 to 16 are all tried, and ValidateAssembly decides how many are kept. Glass
 			' is built after the panels and before the accessory pack, astragal and automation
 			' kit.
