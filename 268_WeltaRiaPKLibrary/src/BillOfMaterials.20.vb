@@ -193,7 +193,7 @@ Partial Public Class BillOfMaterials
                         ElseIf ML.Name.Contains("Center") Then
                             mbomGlassLabel = "Center Glass"
                             If IsDoorWindow Or IsMultiSlideDoor Then
-                                mbomGlassLabel = "Glass 3"
+                                mbomGlassLabel = "Glass 2"
                             End If
                         Else
                             ' Names such as "P3 Grille" or "P12 Grille" become "Glass 3" or "Glass
