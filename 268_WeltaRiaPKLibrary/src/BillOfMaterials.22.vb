@@ -123,6 +123,8 @@ Partial Public Class BillOfMaterials
                         Dim assemblyName2 As String = oAssembly2.Name
                         If Not oAssembly2.Instructions("Assembly Description") Is Nothing Then
                             assemblyDesc = oAssembly2.Instructions("Assembly Description").Value
+                        Else
+                            assemblyDesc = ""
                         End If
                         If assemblyDesc <> "" Then
                             oAssembly2.Description = assemblyDesc
@@ -130,6 +132,8 @@ Partial Public Class BillOfMaterials
                         For Each oAssembly3 As TormeVex.MultilevelBom In Window.MultiLevelBOM(min)
                             If Not oAssembly3.Instructions("Assembly Description") Is Nothing Then
                                 assemblyDesc = oAssembly3.Instructions("Assembly Description").Value
+                            Else
+                                assemblyDesc = ""
                             End If
                             If assemblyDesc <> "" Then
                                 oAssembly3.Description = assemblyDesc
@@ -178,7 +182,7 @@ Partial Public Class BillOfMaterials
         Select Case Common.Windows(0).LibraryObject.Quote.ShippingMethodID.ToString.ToUpper
             Case "50097B38-3444-4D9D-ADF6-815B4B0282E1", _
                 "BCF6435B-BCAB-427B-82E5-F8C5038B1938"
-                isExpress = False
+                isExpress = True
         End Select
 
         If isExpress = True Then
