@@ -514,6 +514,7 @@ Partial Public Class BillOfMaterials
                         params(1) = sashBOM
 
                         CType(Me, VSAPKLibrary).LibraryObject.RunPKLibraryClassFunction(1026, "BillOfMaterials_Frame_Sash", "CreateBOMParts_Paint", params)
+                        If sashBOM.Parts.Count > 0 Then mainBOM.Add(sashBOM)
                     End If
 
 
