@@ -914,7 +914,7 @@ Partial Public Class BillOfMaterials
                             AddNewPartInstruction(P, "Container Type (Trackpoint)", ContainerType2)
                             If ContainerType2 <> "UNKNOWN" Then ContainerType = ContainerType2
                         Next
-                        AddNewAssembyInstruction(CommonInstructions, "Container Type", Common.CategoryCode)
+                        AddNewAssembyInstruction(CommonInstructions, "Container Type", ContainerType)
 
                         'Get Special Ship Quantity Instruction Value
                         ' *******************************************
