@@ -457,10 +457,8 @@ Partial Public Class BillOfMaterials
                     ' 29.1234.
                     CutLength = currentC.CompLength - 1
                     CutLength = SharedLibrary.MathHelpers.Round(CutLength, 0.0001, GeneralMath.RoundDirection.Down)
-                    ' BCI is the same list that was passed for the glazing bead. These bracket
-                    ' entries are appended after the bead's, so names such as Color, Part Class,
-                    ' Part Type, Profile and Quantity appear in it twice: bead values first,
-                    ' bracket values second.
+                    ' CreatePartGeoBOM_CreatePart cleared BCI after the glazing bead, so these are
+                    ' the bracket's only entries.
                     BCI.Add(New CommonLibrary.MultilevelBomInstruction("Color", "Black"))
                     BCI.Add(New CommonLibrary.MultilevelBomInstruction("Cut Length", CutLength))
                     BCI.Add(New CommonLibrary.MultilevelBomInstruction("Cut Length (Rounded)", CutLength))
@@ -627,8 +625,8 @@ Partial Public Class BillOfMaterials
             ' The first common BOM is sorted separately from the window BOM.
             SortAssemblyInstructions(Common, Common.MultiLevelBOM.Item(0))
         End If
-        ' Windows(0) is indexed here outside the window check above.
-        If Common.Windows(0).MultiLevelBOM.Count > 0 Then
+        ' The window BOM is sorted only when a window is present.
+        If win IsNot Nothing AndAlso Common.Windows(0).MultiLevelBOM.Count > 0 Then
             'call it for each window that has a bom
             SortAssemblyInstructions(Common, Common.Windows(0).MultiLevelBOM.Item(0))
             ' The top of the window BOM, each child assembly and the parts of each child are all
