@@ -218,6 +218,7 @@ Partial Public Class BillOfMaterials
         miMLBOM_CommonInstructions.Description = "Common Instructions"
         AddNewAssembyInstruction(miMLBOM_CommonInstructions, "Assembly Description", "Common Instructions")
         AddNewAssembyInstruction(miMLBOM_CommonInstructions, "Reverse Bang Part Number", "True")
+        Common.MultiLevelBOM.Add(miMLBOM_CommonInstructions)
     End Sub
 
     ''' <summary>
