@@ -38,6 +38,7 @@ Partial Public Class BillOfMaterials
                     ' missing or hidden, the Common Instructions below still get the Bradedor
                     ' display label and releasing view, even though no stock part was added.
                     Dim HasStockCornerSectionPart As Boolean = True
+                    StandOrHT = ""
                     ' AndAlso stops at the first missing link, so each lookup runs only when the
                     ' one before it returned something.
                     If window.ParentWrapping IsNot Nothing AndAlso window.ParentWrapping.QuestionGroups("Casing-Jambs-Trim") IsNot Nothing AndAlso window.ParentWrapping.QuestionGroups("Casing-Jambs-Trim").Questions("Stock Display Part Number") IsNot Nothing AndAlso window.ParentWrapping.QuestionGroups("Casing-Jambs-Trim").Questions("Stock Display Part Number").Visible = True Then
@@ -96,10 +97,9 @@ Partial Public Class BillOfMaterials
                         LibraryObject.RunPKLibraryClassFunction(1028, "BillOfMaterials_Wrapping", "AddWrappingAssemblyInstructions", LibraryArguments) 'add wrapping instructions
                         LibraryObject.RunPKLibraryClassFunction(1029, "BillOfMaterials_Routings_AssemblyInstructions", "AddDataWarehouseInstructions", LibraryArguments) 'Add DWRO instruction
                         AddWindowGroupDimensionInstructions(common)
-                        ' StandOrHT is declared outside the window loop. Once one window sets it,
-                        ' every later window also gets "Stock Corner Section" as its Work Order
-                        ' Type.
-                        StandOrHT = "Stock Corner Section"
+                        ' StandOrHT is cleared for each Unit and set here only when a stock part
+                        ' was added to this window.
+                        If HasStockCornerSectionPart Then StandOrHT = "Stock Corner Section"
                     End If
 
 
