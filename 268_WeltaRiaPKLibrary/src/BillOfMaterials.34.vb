@@ -192,7 +192,7 @@ Partial Public Class BillOfMaterials
                 If strPlaneDownToFaceDimensionText <> strProfileWidth Then
                     strPartProfileValue = strPlaneDownToFaceDimensionText
                     If IsNumeric(strPartProfileValue) Then
-                        strPartProfileValue = Num2Frac(strPartProfileValue) & Chr(34)
+                        strPartProfileValue = Num2Frac(strPartProfileValue)
                     End If
                     If strProfileWidth = "" Then
                         strProfileWidth = strPlaneDownToFaceDimensionText
@@ -426,7 +426,7 @@ Partial Public Class BillOfMaterials
                 For Each PartWithBoardfeet As MultilevelBomPart In b.Parts
                     Dim CurrentBOMProfile As String = GetInstructionValues(PartWithBoardfeet.Instructions("Part Type"))
 
-                    If PartWithBoardfeet.Description.Contains(strProfileAndFinItem) And PartWithBoardfeet.Description.Contains(CurrentBOMProfile) = False Then
+                    If strProfileAndFinItem <> "" And PartWithBoardfeet.Description.Contains(strProfileAndFinItem) And PartWithBoardfeet.Description.Contains(CurrentBOMProfile) = False Then
                         PartWithBoardfeet.Description = PartWithBoardfeet.Description.Replace(strProfileAndFinItem, CurrentBOMProfile)
                     End If
                 Next
@@ -617,7 +617,7 @@ Partial Public Class BillOfMaterials
 
         ' Sorting runs after all instructions and parts are in place, so instructions added
         ' after this point stay unsorted.
-        If Common.Windows(0).MultiLevelBOM.Count > 0 Then
+        If Not Common.Windows(0) Is Nothing AndAlso Common.Windows(0).MultiLevelBOM.Count > 0 Then
             SortAssemblyInstructions(Common, Common.Windows(0).MultiLevelBOM(0))
             For Each b As MultilevelBom In Common.Windows(0).MultiLevelBOM(0)
                 'This call to "SortAssemblyInstructions" will sort all instructions on the SO BOM
