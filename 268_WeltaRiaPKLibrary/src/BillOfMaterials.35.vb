@@ -420,9 +420,17 @@ Partial Public Class [BillOfMaterials]
         ' inch mark. For example, 2.5 is written with ' in place of ".
         If strInstructionName.Contains("(In Feet)") Then
             strFracQuestionInches = strFracQuestionInches.Replace("""", "'")
-            oAssembly.Instructions.Add(New MultilevelBomInstruction(strInstructionName & " (Fractional Feet)", strFracQuestionInches))
+            If oAssembly.Instructions(strInstructionName & " (Fractional Feet)") Is Nothing Then
+                oAssembly.Instructions.Add(New MultilevelBomInstruction(strInstructionName & " (Fractional Feet)", strFracQuestionInches))
+            Else
+                oAssembly.Instructions(strInstructionName & " (Fractional Feet)").Value = strFracQuestionInches
+            End If
         Else
-            oAssembly.Instructions.Add(New MultilevelBomInstruction(strInstructionName & " (Fractional Inches)", strFracQuestionInches))
+            If oAssembly.Instructions(strInstructionName & " (Fractional Inches)") Is Nothing Then
+                oAssembly.Instructions.Add(New MultilevelBomInstruction(strInstructionName & " (Fractional Inches)", strFracQuestionInches))
+            Else
+                oAssembly.Instructions(strInstructionName & " (Fractional Inches)").Value = strFracQuestionInches
+            End If
         End If
 
     End Sub
