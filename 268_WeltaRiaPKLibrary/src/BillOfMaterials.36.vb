@@ -49,7 +49,7 @@ Partial Public Class BillOfMaterials
     ''' <summary>
     ''' Flags assemblies for removal and adds container, loose, work-order and routing instructions.
     ''' sUnitType and sCptType keep the values read for the last window that has BOM entries, and
-    ''' every check after the first loop uses those values. At least one window is required because
+    ''' the checks after the first loop use those values, except the FenTech glass check. At least one window is required because
     ''' Windows(0) is read directly.
     ''' </summary>
     Private Sub FlagBOMAssembliesForRemoval(ByVal Common As AVSACommon)
@@ -306,7 +306,7 @@ Partial Public Class BillOfMaterials
             ''Case Tkt #9380 - BEGIN
             If CSSharedFunctions.CC_IsFenTechUnit(oWindow) Then
                 ''Case Tkt #9380 - END
-                If sUnitType = "Frame Only" And CSSharedFunctions.CC_IsFenTechForgentCardinalGlass(oWindow) Then
+                If GetWindowUnitType(oWindow) = "Frame Only" And CSSharedFunctions.CC_IsFenTechForgentCardinalGlass(oWindow) Then
                     Dim oUnitMultilevebom As MultilevelBom = oWindow.MultiLevelBom.Item("Unit")
                     If Not oUnitMultilevebom Is Nothing Then
                         For Each oSubBom As MultilevelBom In oUnitMultilevebom
@@ -340,5 +340,25 @@ Partial Public Class BillOfMaterials
             AFilterWrappingBOMAssemblies(Common, Common.MultiLevelBOM.Item(0))
         End If
     End Sub
+
+    ''' <summary>
+    ''' Returns the unit type of one window, worked out the same way as in FlagBOMAssembliesForRemoval.
+    ''' </summary>
+    Private Function GetWindowUnitType(ByVal oWindow As AWindow) As String
+        Dim sType As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Unit Type", True, "")
+        Dim sCpt As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Component Part Type", True, "")
+        If (sCpt = "") Then
+            sCpt = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Replacement Component Part Type", True, "")
+        End If
+        Dim sReplacement As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Replacement Item", True, "")
+        If CSSharedFunctions.CC_IsFieldService(oWindow) And sReplacement <> "" Then
+            sType = sReplacement
+        End If
+        Select Case sCpt
+            Case "Jambs Only", "PDL Kit"
+                sType = sCpt
+        End Select
+        Return sType
+    End Function
 
 End Class
