@@ -139,10 +139,13 @@ Partial Public Class BillOfMaterials
                                     If strScreenReceiverKit = "Yes" AndAlso oAssembly.Name = "Frame" Then
                                         For Each oSubAssembly As MultilevelBom In oAssembly
                                             If oSubAssembly.Name = "Screen Receiver" Then
-                                                Dim oScreenReceiverKit As New MultilevelBom("Screen Receiver Kit", 1)
+                                                Dim oScreenReceiverKit As MultilevelBom = oAssemblyListToAddToUnitAssembly("Screen Receiver Kit")
                                                 ' Only the first Screen Receiver Kit with this name
                                                 ' goes into the list.
-                                                If oAssemblyListToAddToUnitAssembly("Screen Receiver Kit") Is Nothing Then oAssemblyListToAddToUnitAssembly.Add(oScreenReceiverKit)
+                                                If oScreenReceiverKit Is Nothing Then
+                                                    oScreenReceiverKit = New MultilevelBom("Screen Receiver Kit", 1)
+                                                    oAssemblyListToAddToUnitAssembly.Add(oScreenReceiverKit)
+                                                End If
                                                 For Each oPart As MultilevelBomPart In oSubAssembly.Parts
                                                     Dim strPartType As String = GetInstructionValues(oPart.Instructions("Part Type"))
                                                     ' Only screen channels and fasteners from the Screen
