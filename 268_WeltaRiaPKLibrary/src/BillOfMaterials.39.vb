@@ -84,7 +84,7 @@ Private Sub ComponentPartsBOMFiltering_Vinyl(ByVal Common As WeltaRia.AVSACommon
 
             ' Example: name "Bead for Sash" with piece "Left" gives "Bead for Sash-Left". Parts
             ' must carry that exact suffixed name to match.
-            If ComponentPartType = "Glazing Bead" And ComponentPartName <> "Bead for All" Then
+            If ComponentPartType = "Glazing Bead" And Bead <> "" And Bead <> "Bead for All" Then
                 ComponentPartName = ComponentPartName & "-" & ComponentWhichPiece
             End If
             If ComponentPartType = "Exterior Casing/Accessories" Or ComponentPartType = "Interior Casing/Accessories" Or ComponentPartType = "Extension Jambs" Then
@@ -244,7 +244,7 @@ Private Sub ComponentPartsBOMFiltering_Vinyl(ByVal Common As WeltaRia.AVSACommon
                                             ' name match goes straight into the kit. A piece value
                                             ' that none of the branches below tests, such as
                                             ' "Head" for a Balance Cover, adds nothing.
-                                            If ((PartB.Instructions("Component Part Name").Value = "Balance Cover" Or PartB.Instructions("Component Part Name").Value = "Sash Stop") And ComponentWhichPiece <> "Complete Set") = False Then
+                                            If PartB.Instructions("Component Part Name") Is Nothing OrElse ((PartB.Instructions("Component Part Name").Value = "Balance Cover" Or PartB.Instructions("Component Part Name").Value = "Sash Stop") And ComponentWhichPiece <> "Complete Set") = False Then
                                                 ComponentPartsKitSUBU.Parts.Add(PartB)
                                             Else
                                                 If PartB.Instructions("Component Part Name").Value = "Balance Cover" And ComponentWhichPiece <> "Complete Set" Then
@@ -447,7 +447,7 @@ Private Sub ComponentPartsBOMFiltering_Vinyl(ByVal Common As WeltaRia.AVSACommon
                                                 ComponentPartsKitSUBU.Parts.Add(PartB)
                                             ElseIf Common.Windows(0).SeriesName = "Forgent Series" And (PartB.Description.Contains("Glazing Bead") = True Or PartB.Description.Contains("Stops")) Then
                                                 If ComponentPartType = "Glazing Bead" Then
-                                                    PartLevelMultilevelBom.Parts.Add(PartB)
+                                                    ComponentPartsKitSUBU.Parts.Add(PartB)
                                                 End If
 
                                             End If
@@ -552,7 +552,7 @@ Private Sub ComponentPartsBOMFiltering_Vinyl(ByVal Common As WeltaRia.AVSACommon
                         End If
                     End If
                     '****************************************************************
-                    If (ComponentPartsKitSUBU.Parts.Count = 0) And (IsAssemblyInstructionSet = True) Then
+                    If (ComponentPartsKitSUBU.Parts.Count = 0) And (IsAssemblyInstructionSet = False) Then
                         ' The placeholder carries the requested part name as its Part Type. It is
                         ' flagged as a special order so the kit does not go out empty.
                         Dim becSpecialPart As New TormeVex.MultilevelBomPart("Special Order Component Part", 1)
@@ -598,7 +598,7 @@ Private Sub ComponentPartsBOMFiltering_Vinyl(ByVal Common As WeltaRia.AVSACommon
                                                 Select Case AsmInstruction.Name
 
                                                     Case "Exterior Coating Color"
-                                                        If AsmInstruction.Value <> "None" Or AsmInstruction.Value = "" Then
+                                                        If AsmInstruction.Value <> "None" And AsmInstruction.Value <> "" Then
                                                             Dim RoutingList As ArrayList
                                                             RoutingList = ComponentPartsKitSUBU.Routing
                                                             ' The paint label is the guard. Only the first
