@@ -197,7 +197,7 @@ Partial Public Class BillOfMaterials
       Case "Screen - Left", "Screen - Right"
         If CC_IsSubUnitIncludedScreen(oWindow) = False Then
           AddNewAssembyInstruction(oAssembly, "Is Subunit Included", "False")
-          If strSubUnitOption = "Left" Or strSubUnitOption = "Right" Then
+        ElseIf strSubUnitOption = "Left" Or strSubUnitOption = "Right" Then
             iCount1 = 0 'added for CQ11335
             For Each oThisAssembly1 In oThisAssembly3
               If oThisAssembly1.Name.StartsWith("Screen") Then
@@ -211,7 +211,6 @@ Partial Public Class BillOfMaterials
                 End If
               End If
             Next
-          End If
         End If
 
       Case "Screen - Flanker Left", "Screen - Flanker Right"
