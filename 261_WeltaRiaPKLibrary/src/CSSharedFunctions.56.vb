@@ -256,7 +256,7 @@ Partial Public Class CSSharedFunctions
                         Case "Sash Set"
                             Select Case strFrameStyle
                                 Case "Universal for Accent/Flush"
-                                    sProdSeqCode = "V850 Door Transom Sash Set Universal for Accent/Flush "
+                                    sProdSeqCode = "V850 Door Transom Sash Set Universal for Accent/Flush"
                                 Case "Accent Plus"
                                     sProdSeqCode = "V874 Door Transom Sash Set Accent Plus"
                                 Case "Accent 2.0"
