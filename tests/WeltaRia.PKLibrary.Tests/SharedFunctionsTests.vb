@@ -232,4 +232,31 @@ Public Class SharedFunctionsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AWindowWhoseProductTreeEndsAtARootWithNoParentIsNotAComplementaryProduct()
+        Dim oUnit = Unit(New Windowset With {.Name = "Casement", .DisplayName = "Casement"}, 0, "Classic Series")
+        Dim asUnit As AWindow = oUnit
+        Dim tree As New System.Data.DataTable
+        tree.Columns.Add("NAME")
+        tree.Columns.Add("PARENT", GetType(Integer))
+        tree.Rows.Add("Casement", DBNull.Value)
+        asUnit.LibraryObject = New VSALibrary With {.PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+        asUnit.PropertyBag = New Hashtable
+
+        ' The walk up the tree stops at a node with no parent, as it does at a parent of 0.
+        Assert.False(CSSharedFunctions.CC_IsComplementaryProducts(oUnit))
+    End Sub
+
+    <Fact>
+    Public Sub APartWithNoOverheadCostCostsNothing()
+        Dim oUnit As New Window
+        Dim asUnit As AWindow = oUnit
+        Dim parts As New System.Data.DataTable
+        parts.Columns.Add("OverheadCost", GetType(Single))
+        parts.Rows.Add(DBNull.Value)
+        asUnit.LibraryObject = New VSALibrary With {.PropertyBag = New Hashtable From {{"SELECT OverheadCost FROM Milenix_ItemMasters WHERE Code = '5094774'", parts}}}
+
+        Assert.Equal("0", CSSharedFunctions.PKPartsReturnOverheadCost(oUnit, "5094774"))
+    End Sub
+
 End Class
