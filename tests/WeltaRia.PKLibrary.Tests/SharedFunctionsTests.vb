@@ -259,4 +259,68 @@ Public Class SharedFunctionsTests
         Assert.Equal("0", CSSharedFunctions.PKPartsReturnOverheadCost(oUnit, "5094774"))
     End Sub
 
+    <Fact>
+    Public Sub AWindquestHighPerformanceSmallPaneWeighsAsMuchAsATemperedOne()
+        Dim weights As New List(Of Single)
+        Dim tree As New System.Data.DataTable
+        tree.Columns.Add("NAME")
+        tree.Columns.Add("PARENT", GetType(Integer))
+        tree.Rows.Add("Double Hung", 0)
+        For Each tempered In {"No", "Yes"}
+            Dim oWindow = Unit(New Windowset With {.Name = "Double Hung", .DisplayName = "Double Hung"}, 0, "Windquest Series")
+            Dim asUnit As AWindow = oWindow
+            asUnit.LibraryObject = New VSALibrary With {.PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            asUnit.PropertyBag = New Hashtable
+            asUnit.Width = 30
+            asUnit.Height = 40
+            asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Performance"})
+            asUnit.QuestionGroups("Performance").Questions.Add(BillOfMaterialsClassTests.Answered("Performance", "High Performance"))
+            For Each pane In {"Upper Glass", "Lower Glass"}
+                Dim glass As AWindow = New Window With {.SubUnitName = pane, .Width = 24, .Height = 17, .ParentWindow = oWindow}
+                glass.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Glass"})
+                glass.QuestionGroups("Glass").Questions.Add(BillOfMaterialsClassTests.Answered("Tempered", tempered))
+                asUnit.SubUnits.Add(glass)
+            Next
+            weights.Add(CSSharedFunctions.CustomValue("CalculateTopSashWeight", , oWindow))
+            weights.Add(CSSharedFunctions.CustomValue("CalculateBottomSashWeight", , oWindow))
+        Next
+
+        ' High Performance lifts the lightest (2.44) factor to the tempered pane's 3.26, on both sashes.
+        Assert.Equal(weights(2), weights(0))
+        Assert.Equal(weights(3), weights(1))
+    End Sub
+
+    <Fact>
+    Public Sub AnOrdersExportCodeIsThatOfItsHighestRankedItem()
+        Dim common As New VSACommon
+        For Each item In {"Exterior Swinging Door|Ultra Series", "Casement|Latitude Series"}
+            Dim oWindow = Unit(New Windowset With {.Name = item.Split("|"c)(0), .DisplayName = item.Split("|"c)(0)}, 0, item.Split("|"c)(1))
+            Dim asUnit As AWindow = oWindow
+            asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit"})
+            asUnit.QuestionGroups("Unit").Questions.Add(BillOfMaterialsClassTests.Answered("Unit Type", "Complete Unit"))
+            common.Windows.Add(oWindow)
+        Next
+
+        ' A wooden door (400) outranks a vinyl window (100) listed after it.
+        Assert.Equal("4418.20.40.00|Wooden Doors", CSSharedFunctions.CustomString("ReturnExportCode", common, common.Windows(0)))
+    End Sub
+
+    <Fact>
+    Public Sub ATripleGlassOfOneAndSevenSixteenthsIsNotAlsoOneAndAQuarterThick()
+        Dim oWindow = Unit(New Windowset With {.Name = "Casement", .DisplayName = "Casement"}, 0, "Ultra Series")
+        Dim asUnit As AWindow = oWindow
+        Dim tree As New System.Data.DataTable
+        tree.Columns.Add("NAME")
+        tree.Columns.Add("PARENT", GetType(Integer))
+        tree.Rows.Add("Casement", 0)
+        asUnit.LibraryObject = New VSALibrary With {.PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+        asUnit.PropertyBag = New Hashtable
+        asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Glass"})
+        asUnit.QuestionGroups("Glass").Questions.Add(BillOfMaterialsClassTests.Answered("Glass Thickness", "Triple Glazed"))
+        asUnit.QuestionGroups("Glass").Questions.Add(BillOfMaterialsClassTests.Answered("Fractional Glass Thickness", "1 7/16"""))
+
+        Assert.True(CSSharedFunctions.CC_Is1716Thick(oWindow))
+        Assert.False(CSSharedFunctions.CC_Is125Thick(oWindow))
+    End Sub
+
 End Class
