@@ -66,4 +66,58 @@ Public Class GrilleRatingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AJobSpecificationRatingNotYetEnteredLeavesTheRulesValues()
+        Using database As New LocalDatabase()
+            Dim filtering As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "210", "WindowQuestionFiltering", 0)
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            Dim windowset As New Windowset With {.Name = "Casement", .DisplayName = "Casement"}
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            asUnit.SeriesName = "Classic Series"
+            asUnit.PropertyBag = New Hashtable
+            asUnit.Dimensions = New DimensionList
+            asUnit.Grilleapp = New clsGrilleApp With {.GAI = GrillAppIndex.GrilleInBetweenAirSpace}
+            asUnit.LibraryObject = New VSALibrary With {.DataAccess = database.Open(), .PropertyBag = New Hashtable}
+            filtering.LibraryObject = asUnit.LibraryObject
+            Answered(unit, "Unit", "Unit Type", "Complete Unit")
+            Answered(unit, "Performance", "Performance", "DP Rated")
+            Answered(unit, "Performance", "Job Specification PG Rating Entry", "Specify by Overall")
+            Answered(unit, "Performance", "Job Specification Overall PG Rating", "")
+            Dim overall = Answered(unit, "Performance", "Current Calculated PG Rating", "")
+            Dim rows As New System.Data.DataTable
+            rows.Columns.Add("OverallRating")
+            rows.Columns.Add("PositiveValue")
+            rows.Columns.Add("NegativeValue")
+
+            filtering.SetCalculatedRatingValues(unit, New RatingRule(rows.Rows.Add(35, 40, 35)), True)
+
+            Assert.Equal(35.0F, overall.CurrentFloatValue)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnitsStackedOverAnInswingDoorShareItsWidthAndStandCentredOverIt()
+        Dim filtering As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "210", "WindowQuestionFiltering", 0)
+        Dim door As AWindow = New Window
+        door.ProductType = ProductTypes.AluminumInswingingDoors
+        door.SeriesName = "Heritage Series"
+        Answered(door, "Unit", "Operation", "Inswing")
+        Dim lower As AWindowset = New Windowset With {.Width = 72}
+        lower.Windows.Add(door)
+        Dim stacked As AWindowset = New Windowset
+        For i As Integer = 0 To 1
+            Dim unit As AWindow = New Window
+            unit.Dimensions = New DimensionList From {New Dimension With {.BackendName = "Call Width"}}
+            stacked.Windows.Add(unit)
+        Next
+
+        filtering.StackingBeforeCopyQuestions(New StackingBeforeCopyQuestionsParameters With {.LowerWindowset = lower, .NewWindowSet = stacked})
+
+        ' Two units of 35 7/8, the pair 1/8 in from the door's edge.
+        Assert.Equal(35.875F, stacked.Windows(1).Width)
+        Assert.Equal(0.125F, stacked.StartX)
+    End Sub
+
 End Class

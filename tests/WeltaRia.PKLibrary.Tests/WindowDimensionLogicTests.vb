@@ -136,4 +136,23 @@ Public Class WindowDimensionLogicTests
         Assert.Equal(50.0F, windowset.Windows(1).Dimensions("Frame Height").Value)
     End Sub
 
+    <Fact>
+    Public Sub AForgentTripleSlidingWindowsSashSplitDefaultsToTheMainSashsShareOfTheSashWidths()
+        Dim logic = DirectCast(ClassFactoryTests.NewFactory().GetObject("pklibrary", "215", "WindowDimensionLogic", 0), WeltaRia.PKLibrary.NonCS_DimensionLogic)
+        For Each name In {"Forgent New Construction Triple Sliding Window", "Forgent Triple Sliding Window"}
+            Dim windowset As AWindowset = New Windowset With {.Name = name}
+            Dim unit As AWindow = New Window
+            unit.ParentWindowset = windowset
+            unit.SeriesName = "Forgent Series"
+            unit.Width = 72
+            unit.Dimensions = New DimensionList From {New Dimension With {.BackendName = "Sash Split"}}
+            windowset.Windows.Add(unit)
+
+            logic.SashSplitDimensionLogic(windowset, unit)
+
+            ' 72 wide: the main sash's 15 9/16 of the sashes' 62 1/4, a quarter.
+            Assert.Equal(0.25, unit.Dimensions("Sash Split").Value, 2)
+        Next
+    End Sub
+
 End Class
