@@ -270,18 +270,18 @@ Partial Public Class WindowQuestionFiltering_Unit
                                 Else
                                     vintageCode = "UCVNT8"
                                 End If
-                            ElseIf modelName = "EP Crank Out" Or modelName = "Match EP Crank Out" Then
+                            ElseIf modelName = "EP Crank Out" Or modelName = "Match EP Crank Out Profile" Then
                                 If windowHardware.Contains("Euro Hinge") And (selUnitType = "Frame Only" Or selUnitType = "Sash Only") And Not hinging = "S" Then
                                     vintageCode = "UCVNT4E"
                                 Else
                                     vintageCode = "UCVNT4"
                                 End If
-                            ElseIf modelName = "EP Push Out" Or modelName = "Match EP Push Out" Then
+                            ElseIf modelName = "EP Push Out" Or modelName = "Match EP Push Out Profile" Then
                                 vintageCode = "UCVNT1"
                                 If (screenType = "Retractable Screen Prep" Or screenType = "Retractable Screen") And (selUnitType = "Frame Only" Or selUnitType = "Screen Only") Then
                                     vintageCode = "UCVNT1-RET"
                                 End If
-                            ElseIf modelName = "XL Crank Out" Or modelName = "Match XL Crank Out" Then
+                            ElseIf modelName = "XL Crank Out" Or modelName = "Match XL Crank Out Profile" Then
                                 If isAwning Then
                                     vintageCode = "UCVNT2"
                                 Else
