@@ -250,7 +250,7 @@ Partial Public Class BillOfMaterials
                         ElseIf MBOM.Name.Contains("Center") Then
                             GlassLabelValue = "Center Glass"
                             If IsStileAndRailDoor = True Or IsMultiSlidingDoor = True Then
-                                GlassLabelValue = "Glass 3"
+                                GlassLabelValue = "Glass 2"
                             End If
                         ElseIf (MBOM.Name.StartsWith("P1") Or MBOM.Name.StartsWith("P2") Or MBOM.Name.StartsWith("P3") Or MBOM.Name.StartsWith("P4") _
                             Or MBOM.Name.StartsWith("P5") Or MBOM.Name.StartsWith("P6") Or MBOM.Name.StartsWith("P7") Or MBOM.Name.StartsWith("P8") _
