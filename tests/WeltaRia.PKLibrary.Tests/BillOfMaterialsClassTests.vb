@@ -65,6 +65,61 @@ Public Class BillOfMaterialsClassTests
     End Sub
 
     <Fact>
+    Public Sub ALeftSideScreenOrdersRightScreenAssemblyIsMarkedAsNotIncluded()
+        Using database As New LocalDatabase()
+            Dim unit As AWindow = NewUnit(database, "Double Hung", "Classic Series", "Unit Type", "Spring Screen Conversion Kit", "Sub Unit Type", "Left")
+            Dim unitBom As New MultilevelBom("Unit", 1)
+            Dim leftScreen As New MultilevelBom("Screen - Left", 1)
+            Dim rightScreen As New MultilevelBom("Screen - Right", 1)
+            unitBom.Add(leftScreen)
+            unitBom.Add(rightScreen)
+            unit.MultiLevelBOM.Add(unitBom)
+
+            For Each screen In {leftScreen, rightScreen}
+                unit.LibraryObject.RunPKLibraryClassFunction(240, "BillOfMaterials", "AddIsSubUnitIncludedAssemblyInstruction", New Object() {unit, screen})
+            Next
+
+            Assert.Null(leftScreen.Instructions.Item("Is Subunit Included"))
+            Assert.Equal("False", rightScreen.Instructions.Item("Is Subunit Included").Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnUpdatedWidthKeepsOneFractionalInstructionWithTheNewValue()
+        Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
+        Dim frame As New MultilevelBom("Frame", 1)
+
+        For Each width In {"36.5", "30"}
+            bill.GetType().GetMethod("AddNewAssembyInstruction", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill, New Object() {frame, "Width", width})
+        Next
+
+        Dim fractions As New Generic.List(Of String)
+        For Each instruction As MultilevelBomInstruction In frame.Instructions
+            If instruction.Name = "Width (Fractional Inches)" Then fractions.Add(CStr(instruction.Value))
+        Next
+        Assert.Equal({"30"""}, fractions)
+    End Sub
+
+    <Fact>
+    Public Sub TwoMatchingPaintPartsAreCombinedWithTheirQuantitiesSummed()
+        Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
+        Dim paints As New MultilevelBomPartList
+        For Each quantity In {"2", "3"}
+            Dim paint As New MultilevelBomPart("PAINT-1", 1) With {.Description = "Paint White"}
+            For Each instruction In {New MultilevelBomInstruction("Part Type", "Paint"), New MultilevelBomInstruction("Profile", "P1"), New MultilevelBomInstruction("Quantity", quantity)}
+                paint.Instructions.Add(instruction)
+            Next
+            paints.Add(paint)
+        Next
+        Dim combined As New MultilevelBomPart("PAINT-1", 1)
+
+        bill.GetType().GetMethod("CombineSimilarPaintParts", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill, New Object() {paints(0), combined, paints})
+
+        Assert.Equal(2.0F, combined.Value)
+        Assert.Equal("5", CStr(paints(0).Instructions.Item("Quantity").Value))
+    End Sub
+
+    <Fact>
     Public Sub AWrappingGuideTakesTheOverallDimensionsInDecimalAndFractionalInches()
         Using database As New LocalDatabase()
             Dim unit As AWindow = UnitOfType(database, "Complete Unit")
