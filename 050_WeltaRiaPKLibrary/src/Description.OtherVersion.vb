@@ -247,7 +247,7 @@ Partial Public Class Description
                     ' text implicitly.
                     Select Case oQuestion.QuestionType
                         Case WeltaRia.QuestionTypes.SingleCheckbox, WeltaRia.QuestionTypes.SingleSelect
-                            oDQ.AnswerText = oQuestion.CurrentAnswer.DisplayName
+                            If oQuestion.CurrentAnswer IsNot Nothing Then oDQ.AnswerText = oQuestion.CurrentAnswer.DisplayName
                         Case WeltaRia.QuestionTypes.FreeText
                             oDQ.AnswerText = oQuestion.CurrentStringValue
                         Case WeltaRia.QuestionTypes.FreeDecimal
@@ -368,7 +368,7 @@ Partial Public Class Description
                 ds = LibraryObject.PropertyBag.Item(strSQL)
             Else
                 ds = oDA.ExecuteQuery(strSQL)
-                LibraryObject.PropertyBag.Add(strSQL, ds)
+                If LibraryObject.PropertyBag IsNot Nothing Then LibraryObject.PropertyBag.Add(strSQL, ds)
             End If
 
             ' dsFull starts as an empty DataSet, so every batch is merged into it.

@@ -488,7 +488,7 @@ Partial Public Class WindowDrawing
                             ' does not carry over.
                             strGrillePattern = ""
                             'Added check for grille Division for SKS_044321
-                            If Not pwGlass.glass(0).Questions("Grille Division Type") Is Nothing AndAlso pwGlass.glass(0).Questions("Grille Division Type").Visible Then
+                            If Not pwGlass.glass(0).Questions("Grille Division Type") Is Nothing AndAlso pwGlass.glass(0).Questions("Grille Division Type").Visible AndAlso Not pwGlass.glass(0).Questions("Grille Division Type").CurrentAnswer Is Nothing Then
                                 strGrillePattern = pwGlass.glass(0).Questions("Grille Division Type").CurrentAnswer.BackendName
                             End If
                             If strGrillePattern = "Custom" Then
