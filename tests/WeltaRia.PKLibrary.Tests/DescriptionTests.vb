@@ -141,4 +141,34 @@ Public Class DescriptionTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheNorthernDoorEnergyStarRatingIsShownWithTheGlass()
+        Using database As New LocalDatabase()
+            Dim description As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "230", "Description", 0)
+            DirectCast(description, AVSAObject).DataAccess = database.Open()
+            Dim ratings As PerformanceRatingDefinitionList = description.GetPerformanceRatingDefinitions(New WindowGroup)
+            Assert.Equal(PerformanceRatingDefinitionVisibility.Glass, ratings.Single(Function(r) r.BackendName = "ES Door N & N/C Zones").Visibility)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnUnansweredDropdownWithoutADefaultIsKeptByItsQuestionWithABlankAnswer()
+        Dim description As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "230", "Description", 0)
+        Dim unit As New Window
+        DirectCast(unit, AWindow).SubUnitName = "Unit"
+        DirectCast(unit, AWindow).VisualIndicator = "A"
+        Dim question As New Question With {.BackendName = "Hinge Color", .DisplayName = "Hinge Color", .Visible = True, .QuestionType = QuestionTypes.pvtDropdownNoDefault}
+        Dim questions As New QuestionList
+        questions.Add(question)
+        ' QADictionary is keyed by ID1, then by the unit and sub-unit, and holds 266's own entry class.
+        Dim entry As Type = description.GetType().GetNestedType("clsDescrQAInfoMilenix", Reflection.BindingFlags.NonPublic)
+        Dim inner As Type = GetType(Dictionary(Of ,)).MakeGenericType(GetType(String), GetType(List(Of )).MakeGenericType(entry))
+        Dim qaDictionary As Object = Activator.CreateInstance(GetType(Dictionary(Of ,)).MakeGenericType(GetType(String), inner))
+        description.GetType().GetMethod("DescBuild_QAList_BuildQAInfo", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(description, New Object() {New VSACommon, unit, questions, qaDictionary, 0, "ExpandedDescription"})
+
+        Dim kept As Object = qaDictionary(question.QuestionID.ToString)("A{}Unit")(0)
+        Assert.Equal("Hinge Color", kept.QuestionText)
+        Assert.Equal("", kept.AnswerText)
+    End Sub
+
 End Class
