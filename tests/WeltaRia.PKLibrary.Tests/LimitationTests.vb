@@ -101,4 +101,66 @@ Public Class LimitationTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AnOldWorldClassicArchedDoubleHungNeedsAThreeInchUpperShortSide()
+        Using database As New LocalDatabase()
+            Dim limits As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "225", "CalcLimitations", 0)
+            Dim unit As New Window
+            Dim asUnit As AWindow = unit
+            Dim windowset As New Windowset With {.Name = "Double Hung", .DisplayName = "Double Hung"}
+            windowset.Windows.Add(unit)
+            asUnit.ParentWindowset = windowset
+            asUnit.SeriesName = "Classic Series"
+            asUnit.SubUnitName = "Unit"
+            asUnit.Shape = WindowTypes.HalfRound
+            asUnit.Width = 36
+            asUnit.Height = 60
+            asUnit.PropertyBag = New Hashtable
+            asUnit.Dimensions = New DimensionList
+            asUnit.DataAccess = database.Open()
+            Dim tree As New DataTable
+            tree.Columns.Add("NAME")
+            tree.Columns.Add("PARENT", GetType(Integer))
+            tree.Rows.Add("Double Hung", 0)
+            asUnit.LibraryObject = New VSALibrary With {.PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
+            unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit"})
+            unit.QuestionGroups("Unit").Questions.Add(New Question With {.BackendName = "Model", .QuestionType = QuestionTypes.Standard_Question, .CurrentAnswer = New Answer With {.BackendName = "Old World Classic"}})
+            Dim upper As New Window
+            DirectCast(upper, AWindow).SubUnitName = "Upper Glass"
+            DirectCast(upper, AWindow).ParentWindow = unit
+            asUnit.SubUnits.Add(upper)
+            ' The upper pane's short side is 2.5" long: enough for most models, not for this one.
+            Dim pane As New Glass With {.Width = 34, .Height = 20}
+            pane.GlassSegments.Add(New LineSegment(0, 0, 34, 0))
+            pane.GlassSegments.Add(New LineSegment(34, 0, 34, 2.5F))
+            pane.GlassSegments.Add(New LineSegment(0, 2.5F, 0, 0))
+            pane.GlassSegments.Add(New LineSegment(0, 2.5F, 34, 2.5F))
+            DirectCast(upper, AWindow).glass.Add(pane)
+            Dim common As New VSACommon With {.WrappingQuestionGroups = New QuestionGroupList, .LibraryObject = asUnit.LibraryObject}
+            common.Windows.Add(unit)
+
+            limits.GetType().GetMethod("CalculateLimitations_RadiusGeo", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(limits, New Object() {common, ""})
+
+            Assert.Contains(common.LimitationErrors, Function(l) l.Message.Contains("minimum 3"" Short Side"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASizeLimitationStaysUnapprovedWhileOneUnitOfTheGroupIsNotApproved()
+        Dim limits As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "225", "CalcLimitations", 0)
+        Dim common As New VSACommon With {.WrappingQuestionGroups = New QuestionGroupList}
+        For Each approval In {"", "Yes"}
+            Dim unit As New Window
+            unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Internal Use"})
+            unit.QuestionGroups("Internal Use").Questions.Add(New Question With {.BackendName = "Approve Size Limitations", .QuestionType = QuestionTypes.Standard_Question, .CurrentAnswer = New Answer With {.BackendName = approval}})
+            common.Windows.Add(unit)
+        Next
+        Dim args As Object() = {"Unit is too wide.", common, ""}
+
+        limits.GetType().GetMethod("AddWindowLimitation_Sizing_Overrideable", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(limits, args)
+
+        ' The first unit's approval is unanswered, so the group is not approved.
+        Assert.Equal("Needs Approval", args(2))
+    End Sub
+
 End Class
