@@ -196,10 +196,9 @@ Partial Public Class CSSharedFunctions
                         ElseIf blnTripleGlazed = True Then
                             sngGlassWeight = sngGlassArea * 4.89
                         Else
-                            sngGlassWeight = sngGlassArea * 2.44
+                            ' High Performance never takes the lightest (2.44) factor.
+                            sngGlassWeight = sngGlassArea * 3.26
                         End If
-
-                        If strPerformanceGrade.Contains("High Performance") = True And sngGlassWeight = CSng(sngGlassArea * 2.44) Then sngGlassWeight = sngGlassArea * 3.26
                     Else
                         ' The calculated PG rating is read only when the group, the question and
                         ' its string value all exist. Otherwise it stays 0, and the lowest-rating
@@ -643,9 +642,9 @@ Partial Public Class CSSharedFunctions
                         ElseIf blnTripleGlazed = True Then
                             sngGlassWeight = sngGlassArea * 4.89
                         Else
-                            sngGlassWeight = sngGlassArea * 2.44
+                            ' High Performance never takes the lightest (2.44) factor.
+                            sngGlassWeight = sngGlassArea * 3.26
                         End If
-                        If strPerformanceGrade.Contains("High Performance") = True And sngGlassWeight = CSng(sngGlassArea * 2.44) Then sngGlassWeight = sngGlassArea * 3.26
                     Else
                         Dim sngCalculatedPG As Single = 0
                         If oWindow.QuestionGroups("Performance") IsNot Nothing Then

@@ -619,9 +619,6 @@ Partial Public Class CSSharedFunctions
                 If strUnitOperation = "Inswing" And (bIsExtDoor Or (bIsDoorTransom And strModel = "Match Inswing Door Profile")) Then
                     oInswingWinList.Add(oWin)
                 End If
-                If CC_IsDoor(oWin) Then
-                    bHasDoor = True
-                End If
                 ' Inswing units never enter the standard-jamb list, so each unit is in at most one
                 ' of the two lists.
                 If Not oInswingWinList.Contains(oWin) Then

@@ -122,7 +122,6 @@ Partial Public Class CSSharedFunctions
             request.Method = Method
             Using dataStream As Stream = request.GetRequestStream()
                 dataStream.Write(rqBody, 0, rqBody.Length)
-                dataStream.Close()
             End Using
         End If
 
@@ -134,8 +133,6 @@ Partial Public Class CSSharedFunctions
                 ' in the response header is not consulted.
                 Using reader As New System.IO.StreamReader(dataStreamResponse)
                     responseFromServer = reader.ReadToEnd()
-                    reader.Close()
-                    dataStreamResponse.Close()
                 End Using
             End Using
         End Using

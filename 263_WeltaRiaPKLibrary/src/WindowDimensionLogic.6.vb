@@ -293,28 +293,8 @@ Partial Public Class WindowDimensionLogic
 
             Select Case NewDimension.BackendName
                 Case "Frame Width"
-                    Dim IndividualWidthofDoor As Single
                     Dim DoorWidthoffset As Single
-                    Dim panelscount As Single = 1.0F
-                    ' The count falls back to 1 when there is no parent windowset or no
-                    ' panels-wide question.
-                    If window.ParentWindowset IsNot Nothing AndAlso window.ParentWindowset.LayoutQuestions("Number of Panels Wide") IsNot Nothing Then panelscount = window.ParentWindowset.LayoutQuestions("Number of Panels Wide").CurrentFloatValue
-                    IndividualWidthofDoor = panelscount
-                    If CSSharedFunctions.CC_IsFoldingDoorOrWindow(window) Then
-                        GetFrameWidthHeightAddonToStandard_FoldingDoorWidthOffset(window, DoorWidthoffset)
-                    ElseIf CSSharedFunctions.CC_IsMultiSlide(window) Then
-                        GetFrameWidthHeightAddonToStandard_MultiSlideDoorWidthOffset(window, DoorWidthoffset)
-                        Dim pockettype As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(window, "Unit", "Pocket", True, "")
-                        ' Pockets add to the divisor, one for a single-side pocket and two for
-                        ' both sides.
-                        Select Case pockettype
-                            Case "Pocket on Both Sides"
-                                IndividualWidthofDoor += 2
-                            Case "Pocket on Left - OSV", "Pocket on Right - OSV"
-                                IndividualWidthofDoor += 1
-                            Case Else
-                        End Select
-                    End If
+                    Dim IndividualWidthofDoor As Single = GetIndividualPanelWidthDivisor(window, DoorWidthoffset)
                     tempDimension = window.Dimensions("Individual Panel Width")
                     ' Example: frame width 120, offset 4, three panels with pockets on both sides
                     ' gives (120 - 4) / 5 = 23.2.
@@ -331,24 +311,8 @@ Partial Public Class WindowDimensionLogic
                     If tempDimension IsNot Nothing Then tempDimension.Value = NewDimension.Value - HeightOffsst
 
                 Case "Individual Panel Width"
-                    Dim IndividualWidthofDoor As Single
                     Dim widthOffset As Single
-                    Dim panelscount As Single = 1.0F
-                    If window.ParentWindowset IsNot Nothing AndAlso window.ParentWindowset.LayoutQuestions("Number of Panels Wide") IsNot Nothing Then panelscount = window.ParentWindowset.LayoutQuestions("Number of Panels Wide").CurrentFloatValue
-                    IndividualWidthofDoor = panelscount
-                    If CSSharedFunctions.CC_IsFoldingDoorOrWindow(window) Then
-                        GetFrameWidthHeightAddonToStandard_FoldingDoorWidthOffset(window, widthOffset)
-                    ElseIf CSSharedFunctions.CC_IsMultiSlide(window) Then
-                        GetFrameWidthHeightAddonToStandard_MultiSlideDoorWidthOffset(window, widthOffset)
-                        Dim pockettype As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(window, "Unit", "Pocket", True, "")
-                        Select Case pockettype
-                            Case "Pocket on Both Sides"
-                                IndividualWidthofDoor += 2
-                            Case "Pocket on Left - OSV", "Pocket on Right - OSV"
-                                IndividualWidthofDoor += 1
-                            Case Else
-                        End Select
-                    End If
+                    Dim IndividualWidthofDoor As Single = GetIndividualPanelWidthDivisor(window, widthOffset)
                     tempDimension = window.Dimensions("Frame Width")
                     ' The frame width is rebuilt from the same offset and panel count used in
                     ' the frame-width case.
@@ -365,5 +329,34 @@ Partial Public Class WindowDimensionLogic
 
         End If
     End Sub
+
+    ''' <summary>
+    ''' The number of panel widths a folding door's or multi-slide's frame width holds, pockets
+    ''' included, and (in DoorWidthoffset) the frame's width offset.
+    ''' </summary>
+    Private Function GetIndividualPanelWidthDivisor(ByVal window As AWindow, ByRef DoorWidthoffset As Single) As Single
+        Dim IndividualWidthofDoor As Single
+        Dim panelscount As Single = 1.0F
+        ' The count falls back to 1 when there is no parent windowset or no
+        ' panels-wide question.
+        If window.ParentWindowset IsNot Nothing AndAlso window.ParentWindowset.LayoutQuestions("Number of Panels Wide") IsNot Nothing Then panelscount = window.ParentWindowset.LayoutQuestions("Number of Panels Wide").CurrentFloatValue
+        IndividualWidthofDoor = panelscount
+        If CSSharedFunctions.CC_IsFoldingDoorOrWindow(window) Then
+            GetFrameWidthHeightAddonToStandard_FoldingDoorWidthOffset(window, DoorWidthoffset)
+        ElseIf CSSharedFunctions.CC_IsMultiSlide(window) Then
+            GetFrameWidthHeightAddonToStandard_MultiSlideDoorWidthOffset(window, DoorWidthoffset)
+            Dim pockettype As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(window, "Unit", "Pocket", True, "")
+            ' Pockets add to the divisor, one for a single-side pocket and two for
+            ' both sides.
+            Select Case pockettype
+                Case "Pocket on Both Sides"
+                    IndividualWidthofDoor += 2
+                Case "Pocket on Left - OSV", "Pocket on Right - OSV"
+                    IndividualWidthofDoor += 1
+                Case Else
+            End Select
+        End If
+        Return IndividualWidthofDoor
+    End Function
 #End Region
 End Class

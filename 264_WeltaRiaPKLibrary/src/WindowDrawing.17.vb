@@ -295,8 +295,9 @@ Partial Public Class WindowDrawing
                     ' Up to two trailing words are cut from the height part while it is longer
                     ' than 3 characters. For example, "22 X 64 Full Lite" gives "64 Full" and
                     ' then "64".
-                    If arWidthHeight(arWidthHeight.Length - 1).Trim.Length > 3 AndAlso arWidthHeight(arWidthHeight.Length - 1).Trim.Contains(" ") Then arWidthHeight(arWidthHeight.Length - 1) = arWidthHeight(arWidthHeight.Length - 1).Trim.Substring(0, arWidthHeight(arWidthHeight.Length - 1).Trim.LastIndexOf(" "))
-                    If arWidthHeight(arWidthHeight.Length - 1).Trim.Length > 3 AndAlso arWidthHeight(arWidthHeight.Length - 1).Trim.Contains(" ") Then arWidthHeight(arWidthHeight.Length - 1) = arWidthHeight(arWidthHeight.Length - 1).Trim.Substring(0, arWidthHeight(arWidthHeight.Length - 1).Trim.LastIndexOf(" "))
+                    arWidthHeight(arWidthHeight.Length - 1) = arWidthHeight(arWidthHeight.Length - 1).Trim
+                    If arWidthHeight(arWidthHeight.Length - 1).Length > 3 AndAlso arWidthHeight(arWidthHeight.Length - 1).Contains(" ") Then arWidthHeight(arWidthHeight.Length - 1) = arWidthHeight(arWidthHeight.Length - 1).Substring(0, arWidthHeight(arWidthHeight.Length - 1).LastIndexOf(" ")).Trim
+                    If arWidthHeight(arWidthHeight.Length - 1).Length > 3 AndAlso arWidthHeight(arWidthHeight.Length - 1).Contains(" ") Then arWidthHeight(arWidthHeight.Length - 1) = arWidthHeight(arWidthHeight.Length - 1).Substring(0, arWidthHeight(arWidthHeight.Length - 1).LastIndexOf(" ")).Trim
                     ' 7 is used for any part that does not parse as a number.
                     WidthLessStile = 7
                     HeightLessRail = 7

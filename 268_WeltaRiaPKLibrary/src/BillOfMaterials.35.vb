@@ -420,17 +420,9 @@ Partial Public Class [BillOfMaterials]
         ' inch mark. For example, 2.5 is written with ' in place of ".
         If strInstructionName.Contains("(In Feet)") Then
             strFracQuestionInches = strFracQuestionInches.Replace("""", "'")
-            If oAssembly.Instructions(strInstructionName & " (Fractional Feet)") Is Nothing Then
-                oAssembly.Instructions.Add(New MultilevelBomInstruction(strInstructionName & " (Fractional Feet)", strFracQuestionInches))
-            Else
-                oAssembly.Instructions(strInstructionName & " (Fractional Feet)").Value = strFracQuestionInches
-            End If
+            AddNewAssembyInstruction(oAssembly, strInstructionName & " (Fractional Feet)", strFracQuestionInches)
         Else
-            If oAssembly.Instructions(strInstructionName & " (Fractional Inches)") Is Nothing Then
-                oAssembly.Instructions.Add(New MultilevelBomInstruction(strInstructionName & " (Fractional Inches)", strFracQuestionInches))
-            Else
-                oAssembly.Instructions(strInstructionName & " (Fractional Inches)").Value = strFracQuestionInches
-            End If
+            AddNewAssembyInstruction(oAssembly, strInstructionName & " (Fractional Inches)", strFracQuestionInches)
         End If
 
     End Sub

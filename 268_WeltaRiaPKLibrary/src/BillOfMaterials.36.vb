@@ -70,24 +70,7 @@ Partial Public Class BillOfMaterials
             For MBOM = 0 To Common.Windows(WID).MultiLevelBOM.Count - 1
                 ' These values are read again for each BOM entry of the window. A window with no
                 ' BOM entries is never read and cannot set either flag.
-                Dim bIsFentech As Boolean = CSSharedFunctions.CC_IsFieldService(Common.Windows(WID))
-                sUnitType = CSSharedFunctions.GetQuestionCurrentBackEndValue(Common.Windows(WID), "Unit", "Unit Type", True, "")
-                sCptType = CSSharedFunctions.GetQuestionCurrentBackEndValue(Common.Windows(WID), "Unit", "Component Part Type", True, "")
-                If (sCptType = "") Then
-                    sCptType = CSSharedFunctions.GetQuestionCurrentBackEndValue(Common.Windows(WID), "Unit", "Replacement Component Part Type", True, "")
-                End If
-                Dim ReplacementUnitType As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(Common.Windows(WID), "Unit", "Replacement Item", True, "")
-                ' For field-service units, a replacement item overrides the unit type. Both
-                ' operands are evaluated because And does not short-circuit.
-                If bIsFentech And ReplacementUnitType <> "" Then
-                    sUnitType = ReplacementUnitType
-                End If
-                ' A "Jambs Only" or "PDL Kit" component part type replaces the unit type, even
-                ' after the replacement override above.
-                Select Case sCptType
-                    Case "Jambs Only", "PDL Kit"
-                        sUnitType = sCptType
-                End Select
+                sUnitType = GetWindowUnitType(Common.Windows(WID), sCptType)
                 ' Both flags are sticky. One window with a partial unit type is enough to set them
                 ' for the whole order.
                 If sUnitType <> "Complete Unit" And sUnitType <> "Parts Only" And sUnitType <> "" Then
@@ -306,7 +289,7 @@ Partial Public Class BillOfMaterials
             ''Case Tkt #9380 - BEGIN
             If CSSharedFunctions.CC_IsFenTechUnit(oWindow) Then
                 ''Case Tkt #9380 - END
-                If GetWindowUnitType(oWindow) = "Frame Only" And CSSharedFunctions.CC_IsFenTechForgentCardinalGlass(oWindow) Then
+                If GetWindowUnitType(oWindow, "") = "Frame Only" And CSSharedFunctions.CC_IsFenTechForgentCardinalGlass(oWindow) Then
                     Dim oUnitMultilevebom As MultilevelBom = oWindow.MultiLevelBom.Item("Unit")
                     If Not oUnitMultilevebom Is Nothing Then
                         For Each oSubBom As MultilevelBom In oUnitMultilevebom
@@ -342,23 +325,29 @@ Partial Public Class BillOfMaterials
     End Sub
 
     ''' <summary>
-    ''' Returns the unit type of one window, worked out the same way as in FlagBOMAssembliesForRemoval.
+    ''' Returns the unit type of one window and sets sCptType to its component part type, as
+    ''' FlagBOMAssembliesForRemoval reads them.
     ''' </summary>
-    Private Function GetWindowUnitType(ByVal oWindow As AWindow) As String
-        Dim sType As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Unit Type", True, "")
-        Dim sCpt As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Component Part Type", True, "")
-        If (sCpt = "") Then
-            sCpt = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Replacement Component Part Type", True, "")
+    Private Function GetWindowUnitType(ByVal oWindow As AWindow, ByRef sCptType As String) As String
+        Dim bIsFentech As Boolean = CSSharedFunctions.CC_IsFieldService(oWindow)
+        Dim sUnitType As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Unit Type", True, "")
+        sCptType = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Component Part Type", True, "")
+        If (sCptType = "") Then
+            sCptType = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Replacement Component Part Type", True, "")
         End If
-        Dim sReplacement As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Replacement Item", True, "")
-        If CSSharedFunctions.CC_IsFieldService(oWindow) And sReplacement <> "" Then
-            sType = sReplacement
+        Dim ReplacementUnitType As String = CSSharedFunctions.GetQuestionCurrentBackEndValue(oWindow, "Unit", "Replacement Item", True, "")
+        ' For field-service units, a replacement item overrides the unit type. Both
+        ' operands are evaluated because And does not short-circuit.
+        If bIsFentech And ReplacementUnitType <> "" Then
+            sUnitType = ReplacementUnitType
         End If
-        Select Case sCpt
+        ' A "Jambs Only" or "PDL Kit" component part type replaces the unit type, even
+        ' after the replacement override above.
+        Select Case sCptType
             Case "Jambs Only", "PDL Kit"
-                sType = sCpt
+                sUnitType = sCptType
         End Select
-        Return sType
+        Return sUnitType
     End Function
 
 End Class
