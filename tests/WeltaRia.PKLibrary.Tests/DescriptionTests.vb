@@ -110,30 +110,13 @@ Public Class DescriptionTests
     <Fact>
     Public Sub ACompleteUnitWithOnlyThePlainHallmarkQuestionTakesTheHallmarkLabel()
         Using database As New LocalDatabase()
-            Dim unit As New Window
-            Dim asUnit As AWindow = unit
-            Dim group As New WindowGroup
-            Dim windowset As New Windowset With {.Name = "Double Hung", .DisplayName = "Double Hung", .ParentWindowGroup = group}
-            group.WindowSets.Add(windowset)
-            windowset.Windows.Add(unit)
-            asUnit.ParentWindowset = windowset
-            asUnit.SeriesName = "Classic Series"
-            asUnit.SubUnitName = "Unit"
-            asUnit.PropertyBag = New Hashtable
-            asUnit.Dimensions = New DimensionList
-            asUnit.DataAccess = database.Open()
-            Dim tree As New DataTable
-            tree.Columns.Add("NAME")
-            tree.Columns.Add("PARENT", GetType(Integer))
-            tree.Rows.Add("Double Hung", 0)
-            asUnit.LibraryObject = New VSALibrary With {.DataAccess = asUnit.DataAccess, .PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
-            Answer(asUnit, "Unit Type", "Complete Unit")
+            Dim unit As AWindow = BillOfMaterialsClassTests.NewUnit(database, "Double Hung", "Classic Series", "Unit Type", "Complete Unit")
             ' The starred variant of the question is absent.
-            asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Performance", .Name = "Performance"})
-            asUnit.QuestionGroups("Performance").Questions.Add(New Question With {.BackendName = "Hallmark No.", .CurrentStringValue = "HM-1234"})
-            Dim common As New VSACommon With {.WrappingQuestionGroups = New QuestionGroupList, .LibraryObject = asUnit.LibraryObject, .DataAccess = asUnit.DataAccess}
-            common.Windows.Add(unit)
-            common.WindowSets.Add(windowset)
+            unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Performance", .Name = "Performance"})
+            unit.QuestionGroups("Performance").Questions.Add(New Question With {.BackendName = "Hallmark No.", .CurrentStringValue = "HM-1234"})
+            Dim common As VSACommon = unit.ParentCommon
+            common.DataAccess = unit.DataAccess
+            common.WindowSets.Add(unit.ParentWindowset)
 
             WeltaRia.PKLibrary.CSSharedFunctions.SetCommonProperties(common)
 

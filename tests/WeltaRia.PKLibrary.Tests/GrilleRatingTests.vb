@@ -70,18 +70,10 @@ Public Class GrilleRatingTests
     Public Sub AJobSpecificationRatingNotYetEnteredLeavesTheRulesValues()
         Using database As New LocalDatabase()
             Dim filtering As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "210", "WindowQuestionFiltering", 0)
-            Dim unit As New Window
+            Dim unit As Window = BillOfMaterialsClassTests.NewUnit(database, "Casement", "Classic Series", "Unit Type", "Complete Unit")
             Dim asUnit As AWindow = unit
-            Dim windowset As New Windowset With {.Name = "Casement", .DisplayName = "Casement"}
-            windowset.Windows.Add(unit)
-            asUnit.ParentWindowset = windowset
-            asUnit.SeriesName = "Classic Series"
-            asUnit.PropertyBag = New Hashtable
-            asUnit.Dimensions = New DimensionList
             asUnit.Grilleapp = New clsGrilleApp With {.GAI = GrillAppIndex.GrilleInBetweenAirSpace}
-            asUnit.LibraryObject = New VSALibrary With {.DataAccess = database.Open(), .PropertyBag = New Hashtable}
             filtering.LibraryObject = asUnit.LibraryObject
-            Answered(unit, "Unit", "Unit Type", "Complete Unit")
             Answered(unit, "Performance", "Performance", "DP Rated")
             Answered(unit, "Performance", "Job Specification PG Rating Entry", "Specify by Overall")
             Answered(unit, "Performance", "Job Specification Overall PG Rating", "")

@@ -105,26 +105,11 @@ Public Class LimitationTests
     Public Sub AnOldWorldClassicArchedDoubleHungNeedsAThreeInchUpperShortSide()
         Using database As New LocalDatabase()
             Dim limits As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "225", "CalcLimitations", 0)
-            Dim unit As New Window
+            Dim unit As Window = BillOfMaterialsClassTests.NewUnit(database, "Double Hung", "Classic Series", "Model", "Old World Classic")
             Dim asUnit As AWindow = unit
-            Dim windowset As New Windowset With {.Name = "Double Hung", .DisplayName = "Double Hung"}
-            windowset.Windows.Add(unit)
-            asUnit.ParentWindowset = windowset
-            asUnit.SeriesName = "Classic Series"
-            asUnit.SubUnitName = "Unit"
             asUnit.Shape = WindowTypes.HalfRound
             asUnit.Width = 36
             asUnit.Height = 60
-            asUnit.PropertyBag = New Hashtable
-            asUnit.Dimensions = New DimensionList
-            asUnit.DataAccess = database.Open()
-            Dim tree As New DataTable
-            tree.Columns.Add("NAME")
-            tree.Columns.Add("PARENT", GetType(Integer))
-            tree.Rows.Add("Double Hung", 0)
-            asUnit.LibraryObject = New VSALibrary With {.PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
-            unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit"})
-            unit.QuestionGroups("Unit").Questions.Add(New Question With {.BackendName = "Model", .QuestionType = QuestionTypes.Standard_Question, .CurrentAnswer = New Answer With {.BackendName = "Old World Classic"}})
             Dim upper As New Window
             DirectCast(upper, AWindow).SubUnitName = "Upper Glass"
             DirectCast(upper, AWindow).ParentWindow = unit
@@ -136,8 +121,7 @@ Public Class LimitationTests
             pane.GlassSegments.Add(New LineSegment(0, 2.5F, 0, 0))
             pane.GlassSegments.Add(New LineSegment(0, 2.5F, 34, 2.5F))
             DirectCast(upper, AWindow).glass.Add(pane)
-            Dim common As New VSACommon With {.WrappingQuestionGroups = New QuestionGroupList, .LibraryObject = asUnit.LibraryObject}
-            common.Windows.Add(unit)
+            Dim common As VSACommon = asUnit.ParentCommon
 
             limits.GetType().GetMethod("CalculateLimitations_RadiusGeo", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(limits, New Object() {common, ""})
 

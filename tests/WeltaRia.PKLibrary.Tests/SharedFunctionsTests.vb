@@ -262,28 +262,24 @@ Public Class SharedFunctionsTests
     <Fact>
     Public Sub AWindquestHighPerformanceSmallPaneWeighsAsMuchAsATemperedOne()
         Dim weights As New List(Of Single)
-        Dim tree As New System.Data.DataTable
-        tree.Columns.Add("NAME")
-        tree.Columns.Add("PARENT", GetType(Integer))
-        tree.Rows.Add("Double Hung", 0)
-        For Each tempered In {"No", "Yes"}
-            Dim oWindow = Unit(New Windowset With {.Name = "Double Hung", .DisplayName = "Double Hung"}, 0, "Windquest Series")
-            Dim asUnit As AWindow = oWindow
-            asUnit.LibraryObject = New VSALibrary With {.PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
-            asUnit.PropertyBag = New Hashtable
-            asUnit.Width = 30
-            asUnit.Height = 40
-            asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Performance"})
-            asUnit.QuestionGroups("Performance").Questions.Add(BillOfMaterialsClassTests.Answered("Performance", "High Performance"))
-            For Each pane In {"Upper Glass", "Lower Glass"}
-                Dim glass As AWindow = New Window With {.SubUnitName = pane, .Width = 24, .Height = 17, .ParentWindow = oWindow}
-                glass.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Glass"})
-                glass.QuestionGroups("Glass").Questions.Add(BillOfMaterialsClassTests.Answered("Tempered", tempered))
-                asUnit.SubUnits.Add(glass)
+        Using database As New LocalDatabase()
+            For Each tempered In {"No", "Yes"}
+                Dim oWindow As Window = BillOfMaterialsClassTests.NewUnit(database, "Double Hung", "Windquest Series")
+                Dim asUnit As AWindow = oWindow
+                asUnit.Width = 30
+                asUnit.Height = 40
+                asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Performance"})
+                asUnit.QuestionGroups("Performance").Questions.Add(BillOfMaterialsClassTests.Answered("Performance", "High Performance"))
+                For Each pane In {"Upper Glass", "Lower Glass"}
+                    Dim glass As AWindow = New Window With {.SubUnitName = pane, .Width = 24, .Height = 17, .ParentWindow = oWindow}
+                    glass.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Glass"})
+                    glass.QuestionGroups("Glass").Questions.Add(BillOfMaterialsClassTests.Answered("Tempered", tempered))
+                    asUnit.SubUnits.Add(glass)
+                Next
+                weights.Add(CSSharedFunctions.CustomValue("CalculateTopSashWeight", , oWindow))
+                weights.Add(CSSharedFunctions.CustomValue("CalculateBottomSashWeight", , oWindow))
             Next
-            weights.Add(CSSharedFunctions.CustomValue("CalculateTopSashWeight", , oWindow))
-            weights.Add(CSSharedFunctions.CustomValue("CalculateBottomSashWeight", , oWindow))
-        Next
+        End Using
 
         ' High Performance lifts the lightest (2.44) factor to the tempered pane's 3.26, on both sashes.
         Assert.Equal(weights(2), weights(0))
@@ -307,20 +303,16 @@ Public Class SharedFunctionsTests
 
     <Fact>
     Public Sub ATripleGlassOfOneAndSevenSixteenthsIsNotAlsoOneAndAQuarterThick()
-        Dim oWindow = Unit(New Windowset With {.Name = "Casement", .DisplayName = "Casement"}, 0, "Ultra Series")
-        Dim asUnit As AWindow = oWindow
-        Dim tree As New System.Data.DataTable
-        tree.Columns.Add("NAME")
-        tree.Columns.Add("PARENT", GetType(Integer))
-        tree.Rows.Add("Casement", 0)
-        asUnit.LibraryObject = New VSALibrary With {.PropertyBag = New Hashtable From {{"SELECT NAME, PARENT FROM Tree WHERE ID = 0", tree}}}
-        asUnit.PropertyBag = New Hashtable
-        asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Glass"})
-        asUnit.QuestionGroups("Glass").Questions.Add(BillOfMaterialsClassTests.Answered("Glass Thickness", "Triple Glazed"))
-        asUnit.QuestionGroups("Glass").Questions.Add(BillOfMaterialsClassTests.Answered("Fractional Glass Thickness", "1 7/16"""))
+        Using database As New LocalDatabase()
+            Dim oWindow As Window = BillOfMaterialsClassTests.NewUnit(database, "Casement", "Ultra Series")
+            Dim asUnit As AWindow = oWindow
+            asUnit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Glass"})
+            asUnit.QuestionGroups("Glass").Questions.Add(BillOfMaterialsClassTests.Answered("Glass Thickness", "Triple Glazed"))
+            asUnit.QuestionGroups("Glass").Questions.Add(BillOfMaterialsClassTests.Answered("Fractional Glass Thickness", "1 7/16"""))
 
-        Assert.True(CSSharedFunctions.CC_Is1716Thick(oWindow))
-        Assert.False(CSSharedFunctions.CC_Is125Thick(oWindow))
+            Assert.True(CSSharedFunctions.CC_Is1716Thick(oWindow))
+            Assert.False(CSSharedFunctions.CC_Is125Thick(oWindow))
+        End Using
     End Sub
 
 End Class
