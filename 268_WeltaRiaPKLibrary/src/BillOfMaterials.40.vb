@@ -174,7 +174,7 @@ Partial Public Class BillOfMaterials
                                             NewAssembly1.Add(NewsubAssembly1)
                                             For Each ComponentPart1 As MultilevelBom In subAssembly
                                                 Dim NewComponentPart1 As MultilevelBom = CopyBOMAssemblies(New MultilevelBom, ComponentPart1, True, True)
-                                                NewAssembly1.Add(NewComponentPart1)
+                                                NewsubAssembly1.Add(NewComponentPart1)
                                             Next
                                         Next
                                     End If
@@ -189,7 +189,7 @@ Partial Public Class BillOfMaterials
                                             NewAssembly1.Add(NewsubAssembly1)
                                             For Each ComponentPart1 As MultilevelBom In subAssembly
                                                 Dim NewComponentPart1 As MultilevelBom = CopyBOMAssemblies(New MultilevelBom, ComponentPart1, True, True)
-                                                NewAssembly1.Add(NewComponentPart1)
+                                                NewsubAssembly1.Add(NewComponentPart1)
                                             Next
                                         Next
                                     End If
@@ -242,10 +242,9 @@ Partial Public Class BillOfMaterials
                         For Each UnitLineBom As MultilevelBom In Common.Windows(i).MultiLevelBOM
                             ' When For Which Unit is a number, every unit line of a window whose
                             ' indicator does not end with it is marked removed and skipped.
-                            ' Because EndsWith is used, "1" also matches an indicator ending in
-                            ' "11".
+                            ' An indicator ending in "11" does not match "1".
                             If ComponentPartUnit.Length > 0 AndAlso IsNumeric(ComponentPartUnit) Then
-                                If Not Common.Windows(i).VisualIndicator.EndsWith(ComponentPartUnit) Then
+                                If Not IndicatorEndsWithUnit(Common.Windows(i).VisualIndicator, ComponentPartUnit) Then
                                     UnitLineBom.Instructions.Add(RemoveAssemblyInstruction)
                                     AddAssembyInstructionToAllSubassemblies(UnitLineBom, RemoveAssemblyInstruction)
                                     AFilterBOMAssemblies(UnitLineBom)
@@ -268,7 +267,7 @@ Partial Public Class BillOfMaterials
                                             NewUnitLineBom1.Add(NewsubAssembly1)
                                             For Each ComponentPart1 As MultilevelBom In subAssembly
                                                 Dim NewComponentPart1 As MultilevelBom = CopyBOMAssemblies(New MultilevelBom, ComponentPart1, True, True)
-                                                NewUnitLineBom1.Add(NewComponentPart1)
+                                                NewsubAssembly1.Add(NewComponentPart1)
                                             Next
                                         Next
                                     End If
@@ -366,7 +365,7 @@ Partial Public Class BillOfMaterials
                                                             NewUnitSubAssembly.Add(NewsubAssembly1)
                                                             For Each ComponentPart1 As MultilevelBom In subAssembly
                                                                 Dim NewComponentPart1 As MultilevelBom = CopyBOMAssemblies(New MultilevelBom, ComponentPart1, True, True)
-                                                                NewUnitSubAssembly.Add(NewComponentPart1)
+                                                                NewsubAssembly1.Add(NewComponentPart1)
                                                             Next
                                                         Next
                                                     End If
@@ -385,7 +384,7 @@ Partial Public Class BillOfMaterials
                                                             NewUnitSubAssembly.Add(NewsubAssembly1)
                                                             For Each ComponentPart1 As MultilevelBom In subAssembly
                                                                 Dim NewComponentPart1 As MultilevelBom = CopyBOMAssemblies(New MultilevelBom, ComponentPart1, True, True)
-                                                                NewUnitSubAssembly.Add(NewComponentPart1)
+                                                                NewsubAssembly1.Add(NewComponentPart1)
                                                             Next
                                                         Next
                                                     End If
@@ -427,7 +426,7 @@ Partial Public Class BillOfMaterials
                                                         NewUnitComponentSubAssembly.Add(NewsubAssembly1)
                                                         For Each ComponentPart1 As MultilevelBom In subAssembly
                                                             Dim NewComponentPart1 As MultilevelBom = CopyBOMAssemblies(New MultilevelBom, ComponentPart1, True, True)
-                                                            NewUnitComponentSubAssembly.Add(NewComponentPart1)
+                                                            NewsubAssembly1.Add(NewComponentPart1)
                                                         Next
                                                     Next
                                                 End If
@@ -607,7 +606,7 @@ Partial Public Class BillOfMaterials
                             ' With no match or no unit number it goes to the first window.
                             If Not ComponentPartUnit = "" And IsNumeric(ComponentPartUnit) Then
                                 For Each window1 As AWindow In Common.Windows
-                                    If window1.VisualIndicator.EndsWith(ComponentPartUnit) And window1.MultiLevelBOM.Count > 0 Then
+                                    If IndicatorEndsWithUnit(window1.VisualIndicator, ComponentPartUnit) And window1.MultiLevelBOM.Count > 0 Then
                                         window1.MultiLevelBOM(0).Add(LooseParts)
                                         UnitDoesExist = True
                                     End If
@@ -714,5 +713,11 @@ Partial Public Class BillOfMaterials
             End Select
         End If
     End Sub
+
+    Private Function IndicatorEndsWithUnit(ByVal indicator As String, ByVal unit As String) As Boolean
+        If Not indicator.EndsWith(unit) Then Return False
+        If indicator.Length = unit.Length Then Return True
+        Return Not Char.IsDigit(indicator(indicator.Length - unit.Length - 1))
+    End Function
 #End Region    
 End Class
