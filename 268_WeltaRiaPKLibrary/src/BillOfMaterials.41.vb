@@ -90,8 +90,8 @@ Partial Public Class BillOfMaterials
                FenestrationCasementWindow = CC_IsCasement(common.Windows(windowIndex))
                FenestrationSingleHungWindow = CC_IsSingleHung(common.Windows(windowIndex))
                HingeType = GetQuestionCurrentBackEndValue(common.Windows(windowIndex), "Unit", "Hinging", True, "")
-               If FenestrationCasementWindow And (HingeType = "L" Or HingeType = "R") And FenTechUnit Then Exit Sub
-               If FenestrationSingleHungWindow And FenTechUnit And (common.Windows(0).SeriesName = "Latitude Series") Then Exit Sub
+               If FenestrationCasementWindow And (HingeType = "L" Or HingeType = "R") And FenTechUnit Then Continue For
+               If FenestrationSingleHungWindow And FenTechUnit And (common.Windows(0).SeriesName = "Latitude Series") Then Continue For
                LatticeForOASHs = CC_IsCommonFrameProduct(common.Windows(windowIndex))
                ' Without mulls the common-frame path is never used, whatever
                ' CC_IsCommonFrameProduct says.
