@@ -285,12 +285,15 @@ Partial Public Class BillOfMaterials
                                     ' The head's own lengths are read here so the radius jamb
                                     ' keeps them after the temp head takes the sill lengths.
                                     Dim sCutLength As String = onePart.Instructions.Item("Cut Length").Value
-                                    Dim sCutLengthFI As String = onePart.Instructions.Item("Cut Length (Fractional Inches)").Value
+                                    Dim sCutLengthFI As String = ""
+                                    If Not onePart.Instructions.Item("Cut Length (Fractional Inches)") Is Nothing Then
+                                        sCutLengthFI = onePart.Instructions.Item("Cut Length (Fractional Inches)").Value
+                                    End If
                                     For Each PartInst As MultilevelBomInstruction In onePart.Instructions
                                         ' The temp head drops the Radius and Cut Angle
                                         ' instructions, so it is cut straight.
                                         If Not PartInst.Name.Contains("Radius") And Not PartInst.Name.Contains("Cut Angle") Then
-                                            newTrimHead.Instructions.Add(PartInst)
+                                            newTrimHead.Instructions.Add(New MultilevelBomInstruction(PartInst.Name, PartInst.Value, PartInst.InstructionType))
 
                                         End If
                                     Next
@@ -320,7 +323,7 @@ Partial Public Class BillOfMaterials
                                     newTrimJamb.Description = onePart.Description & " Radius"
                                     For Each PartInst As MultilevelBomInstruction In onePart.Instructions
                                         If Not PartInst.Name.Contains("Saw") And Not PartInst.Name.Contains("Welder") Then
-                                            newTrimJamb.Instructions.Add(PartInst)
+                                            newTrimJamb.Instructions.Add(New MultilevelBomInstruction(PartInst.Name, PartInst.Value, PartInst.InstructionType))
                                         End If
                                     Next
                                     If Not newTrimJamb.Instructions.Item("Cut Length") Is Nothing Then
