@@ -290,7 +290,7 @@ Partial Public Class BillOfMaterials : Inherits GeneratedScript_BillOfMaterials
         Dim oRemoveInstruction As New MultilevelBomInstruction("RemoveAssembly", "*^%%$%$")
         ' A sub-assembly counts as a wood part only if it has Manufacturing Process and Profile
         ' instructions and its profile starts with a digit.
-        If Not oSubAssembly.Instructions("Manufacturing Process") Is Nothing And Not oSubAssembly.Instructions("Profile") Is Nothing AndAlso IsNumeric(oSubAssembly.Instructions("Profile").Value.Substring(0, 1)) Then
+        If Not oSubAssembly.Instructions("Manufacturing Process") Is Nothing And Not oSubAssembly.Instructions("Profile") Is Nothing AndAlso oSubAssembly.Instructions("Profile").Value.Length > 0 AndAlso IsNumeric(oSubAssembly.Instructions("Profile").Value.Substring(0, 1)) Then
             Dim sParentProfile As String
             sParentProfile = oSubAssembly.Instructions("Profile").Value
             For Each oLoopAssembly As MultilevelBom In oParentAssembly
@@ -303,7 +303,7 @@ Partial Public Class BillOfMaterials : Inherits GeneratedScript_BillOfMaterials
                 'we have found a wood part with this parent profile
                 If Not oLoopAssembly.Instructions("Manufacturing Process") Is Nothing And Not oLoopAssembly.Instructions("Profile") Is Nothing Then
                     'this is a wood part
-                    If IsNumeric(oLoopAssembly.Instructions("Profile").Value.Substring(0, 1)) Then
+                    If oLoopAssembly.Instructions("Profile").Value.Length > 0 AndAlso IsNumeric(oLoopAssembly.Instructions("Profile").Value.Substring(0, 1)) Then
                         If oLoopAssembly.Instructions("Profile").Value = sParentProfile Then
                             'this is a match
                             'make sure the assembly label is correct (since the assembly label might have been entered incorrectly
@@ -475,7 +475,7 @@ Partial Public Class BillOfMaterials : Inherits GeneratedScript_BillOfMaterials
     Public Sub AddAssemblyWoodPartsCountInstruction(ByVal oAssembly As MultilevelBom)
         If Not oAssembly.Instructions("Manufacturing Process") Is Nothing And Not oAssembly.Instructions("Profile") Is Nothing Then
             'this is a wood part assembly - add count of parts 
-            If IsNumeric(oAssembly.Instructions("Profile").Value.Substring(0, 1)) Then
+            If oAssembly.Instructions("Profile").Value.Length > 0 AndAlso IsNumeric(oAssembly.Instructions("Profile").Value.Substring(0, 1)) Then
                 ' Counts entries in the Parts list, not their quantities. For example, three parts
                 ' with a quantity of 2 each give a count of 3.
                 Dim oWoodPartCountInstruction As New MultilevelBomInstruction("Assembly Part Count", oAssembly.Parts.Count)
