@@ -167,7 +167,7 @@ Partial Public Class BillOfMaterials
                         Case "Exterior Casing/Accessories"
                             ' The exterior group adds 7 inches based on the exterior casing
                             ' answer.
-                            If sCasedUnitValue = "No" Or sCasedUnitValue = "Component Back-Order" And Not oPart.Description.Contains("Sill") Then
+                            If (sCasedUnitValue = "No" Or sCasedUnitValue = "Component Back-Order") And Not oPart.Description.Contains("Sill") Then
                                 LengthAdd = 7
                             End If
                         Case "Interior Casing/Accessories", "Extension Jambs"
