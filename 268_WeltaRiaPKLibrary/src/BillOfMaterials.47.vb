@@ -917,6 +917,8 @@ Partial Public Class BillOfMaterials
                                 SlabCutDownHeight = 0
                                 SlabCutDownHeight = CustomValue("CalculateSashOSMHeight", w.ParentCommon, w)
 
+                                SlabPanelsWide = 0
+
                                 If Not w.ParentWindowset Is Nothing Then
                                     If Not w.ParentWindowset.LayoutQuestions.Item("Number of Panels Wide") Is Nothing Then
                                         SlabPanelsWide = w.ParentWindowset.LayoutQuestions.Item("Number of Panels Wide").CurrentFloatValue
@@ -1160,7 +1162,7 @@ Partial Public Class BillOfMaterials
                                             SlabStyle = SlabPanelStyle
                                         ElseIf SlabPanelWithGlass = "Non-Decorative" Then
                                             SlabGlass = "True"
-                                            SlabBlindOption = "False"
+                                            SlabBlinds = "False"
                                             SlabVentOption = False
                                             SlabGrilleOption = False
                                             SlabGlassOption = "CL"
