@@ -308,6 +308,9 @@ Partial Public Class BillOfMaterials
                         If oPart.ID = "500080" Then
                             sDesc = "M-SHIP"
                             sLocation = "Manawa Shipping"
+                        Else
+                            sDesc = "M-SPECIALS"
+                            sLocation = "Manawa Specials"
                         End If
                         AddLocationInstructions(oPart, sLocation, sDesc)
                     Next
