@@ -165,12 +165,14 @@ Partial Public Class BillOfMaterials
             If UBound(sResults) >= 1 Then
                 sDescription = sResults(1)
             End If
-            ' Both instructions always go on MultiLevelBOM(0), whichever top-level assembly the
-            ' loop is on, and they are added even when empty.
-            oInstructionExportCode = New TormeVex.MultilevelBomInstruction("Export Code", sCode)
-            common.MultiLevelBOM(0).Instructions.Add(oInstructionExportCode)
-            oInstructionExportDescription = New TormeVex.MultilevelBomInstruction("Export Description", sDescription)
-            common.MultiLevelBOM(0).Instructions.Add(oInstructionExportDescription)
+            ' Both instructions go on MultiLevelBOM(0) once, when the loop is on that assembly,
+            ' and they are added even when empty.
+            If oAssemblyCommon Is common.MultiLevelBOM(0) Then
+                oInstructionExportCode = New TormeVex.MultilevelBomInstruction("Export Code", sCode)
+                common.MultiLevelBOM(0).Instructions.Add(oInstructionExportCode)
+                oInstructionExportDescription = New TormeVex.MultilevelBomInstruction("Export Description", sDescription)
+                common.MultiLevelBOM(0).Instructions.Add(oInstructionExportDescription)
+            End If
         Next
 
         For Each aWindow In common.Windows
@@ -318,12 +320,14 @@ Partial Public Class BillOfMaterials
         If bHasMTOWoodPart = False Then
             If common.Windows.Count > 0 Then
                 For Each aWindow As WeltaRia.AWindow In common.Windows
-                    For Each oAssembly As TormeVex.MultilevelBom In aWindow.MultiLevelBOM
-                        bHasMTOWoodPart = CheckIfMTOWoodPartInWorkOrder2(oAssembly, bHasMTOWoodPart)
-                        If bHasMTOWoodPart Then
-                            Exit For
-                        End If
-                    Next
+                    If Not aWindow.MultiLevelBOM Is Nothing Then
+                        For Each oAssembly As TormeVex.MultilevelBom In aWindow.MultiLevelBOM
+                            bHasMTOWoodPart = CheckIfMTOWoodPartInWorkOrder2(oAssembly, bHasMTOWoodPart)
+                            If bHasMTOWoodPart Then
+                                Exit For
+                            End If
+                        Next
+                    End If
                     If bHasMTOWoodPart Then
                         Exit For
                     End If
