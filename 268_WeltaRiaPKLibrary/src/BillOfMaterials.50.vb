@@ -239,7 +239,7 @@ Partial Public Class BillOfMaterials
                 Dim oTable As System.Data.DataTable = BOM_GetFieldsFromItemMasters(LibraryObject, oPart.ID, "MilenixInventoryMethod")
                 If oTable IsNot Nothing Then
                     For Each oRow As System.Data.DataRow In oTable.Rows
-                        If (oRow IsNot Nothing) AndAlso (oRow.Item("MilenixInventoryMethod") IsNot Nothing) Then
+                        If (oRow IsNot Nothing) AndAlso (oRow.Item("MilenixInventoryMethod") IsNot Nothing) AndAlso Not IsDBNull(oRow.Item("MilenixInventoryMethod")) Then
                             AddNewPartInstruction(oPart, "Inventory Method", oRow.Item("MilenixInventoryMethod").ToString)
                             Exit For
                         End If
@@ -272,7 +272,7 @@ Partial Public Class BillOfMaterials
                 Dim oTable As System.Data.DataTable = BOM_GetFieldsFromItemMasters(LibraryObject, oPart.ID, "Planner")
                 If oTable IsNot Nothing Then
                     For Each oRow As System.Data.DataRow In oTable.Rows
-                        If (oRow IsNot Nothing) AndAlso (oRow.Item("Planner") IsNot Nothing) Then
+                        If (oRow IsNot Nothing) AndAlso (oRow.Item("Planner") IsNot Nothing) AndAlso Not IsDBNull(oRow.Item("Planner")) Then
                             AddNewPartInstruction(oPart, "Planner", oRow.Item("Planner").ToString)
                             Exit For
                         End If
