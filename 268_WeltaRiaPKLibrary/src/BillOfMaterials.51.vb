@@ -296,7 +296,7 @@ Partial Public Class BillOfMaterials
                             If sDescrDetail.Length > 0 Then sDescription = sDescription & ", " & sDescrDetail
                         End If
                         'Glass Location
-                        AddNewPartInstruction(oPart, "Receiving Warehouse Description", "Glass")
+                        AddNewPartInstruction(oPart, "Receiving Warehouse Description", sDescription)
                         ' A glass part with an EDI location skips the route-based location below.
                         ' Without a location it falls through to the color check.
                         Continue For
