@@ -63,7 +63,7 @@ Partial Public Class BillOfMaterials
 
 
                     'Find the window that the frame assemblies need to be copied to.
-                    If sWindowsInCurrentFrame.StartsWith(sCurrentWid) Then
+                    If oMatchWindow Is Nothing AndAlso sWidArray(0) = sCurrentWid Then
                         oMatchWindow = oWindow
                     End If
 
