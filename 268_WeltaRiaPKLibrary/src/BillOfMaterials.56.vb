@@ -110,14 +110,14 @@ Partial Public Class BillOfMaterials
                                                 CopyAllSubAssembliesWithParts(pFGBOMAsm_i, newFrame, True)
 
                                             ElseIf pFGBOMAsm_i.Name = "Frame" Then
-                                                ' Reference check against the first window listed in
-                                                ' the group. For any other window, the whole Frame
-                                                ' is copied into this Unit and marked. Its children
+                                                ' Reference check against the common frame assembly.
+                                                ' Any other Frame is copied whole
+                                                ' into this Unit and marked. Its children
                                                 ' that belong to this Unit go directly under the
                                                 ' Unit, and the rest stay inside the copied frame.
-                                                ' For the first window, only matching children move,
+                                                ' For the common frame, only matching children move,
                                                 ' and the Frame itself is neither copied nor marked.
-                                                If pWID IsNot fg_i.WIDs.Item(0) Then
+                                                If pFGBOMAsm_i IsNot CommonFrameAssembly_New Then
                                                     Dim newCommonFrameBOMFrame As MultilevelBom = CopyBOMAssemblies(New MultilevelBom, pFGBOMAsm_i, True, True)
                                                     pFGBOMAsm_i.Instructions.Add(newWrongAssemblyInst)
                                                     Dim newRealUnitFrame As MultilevelBom
@@ -205,17 +205,17 @@ Partial Public Class BillOfMaterials
                             'Set instructions for the Common Frame Assembly
                             Const CommonFrameAssemblyPrefix As String = "BOM_CommonFrame_"
                             Dim FrameAssmblyRegex As Regex = New Regex("^[0-9][0-9][0-9][0-9][A-Z][ ][-][ ]")
-                            Dim firstUnitIndex As Integer = 0
+                            Dim firstUnitIndex As Integer = -1
                             Dim UnitBOMs As New MultilevelBomList
 
                             For z As Integer = 0 To CommonFrameAssembly_New.Count - 1
                                 If CommonFrameAssembly_New.Item(z).Name.StartsWith("Unit ") Then
                                     ' This records the slot just before the first "Unit " child,
-                                    ' and only for a first Unit found past index 0. Example: if
+                                    ' or 0 when that Unit is at index 0. Example: if
                                     ' Units sit at 2 and 3, unit frame children are inserted
                                     ' starting at 1. A first Unit at 0 or 1 both leave this at 0.
-                                    If z > 0 And firstUnitIndex = 0 Then
-                                        firstUnitIndex = z - 1
+                                    If firstUnitIndex = -1 Then
+                                        firstUnitIndex = If(z > 0, z - 1, 0)
                                     End If
                                     ' Only a Unit's "Frame" child takes part in the merge. A Unit
                                     ' without one is left out of UnitBOMs, so its parts and
