@@ -256,7 +256,7 @@ Partial Public Class BillOfMaterials
                 StopHeadPart.Description = "Stop Head"
                 Dim StopHeadCutLength As New MultilevelBomInstruction("Cut Length", "36""")
                 StopHeadPart.Instructions.Add(StopHeadCutLength)
-                Dim StopHeadProfile As New MultilevelBomInstruction("Profile", "2002")
+                Dim StopHeadProfile As New MultilevelBomInstruction("Profile", "4058")
                 StopHeadPart.Instructions.Add(StopHeadProfile)
                 frame4058BOM.Parts.Add(StopHeadPart)
 
