@@ -362,6 +362,10 @@ Partial Public Class BillOfMaterials
                                         'Build the Interior/Exterior Profile for special PDL patterns based on the ProductLine
                                         If bIsVinyl = True Then
                                             pdlProf = LibraryObject.RunPKLibraryClassFunction(1008, "GrilleAppQuestionFiltering_Grids", "GetGrillePartInformation_VinylProducts", New Object() {oWindow, "Profile", "Interior", strInteriorPattern2})
+                                            strPartClass = "Wood Part"
+                                            If strPDLIntProd = "Aluminum" OrElse pdlProf.StartsWith("MW") = True Then
+                                                strPartClass = "Aluminum Extrusion"
+                                            End If
                                         Else
                                             pdlProf = LibraryObject.RunPKLibraryClassFunction(1008, "GrilleAppQuestionFiltering_Grids", "GetGrillePDLPartProfile_WoodProducts", New Object() {oWindow, "Interior", strInteriorPattern2, "Performance Divided Lites"})
 
@@ -369,10 +373,10 @@ Partial Public Class BillOfMaterials
 
                                         If strPDLIntProd.Contains("PVC") Then
                                             pdlProf = pdlProf & " - PVC"
-                                            ' strPartClass carries over from the first interior
-                                            ' bar, so the second bar keeps "Wood Part", "Aluminum
-                                            ' Extrusion" or "PVC Component" unless the PVC test
-                                            ' changes it.
+                                            ' For vinyl, strPartClass is set again above from this
+                                            ' bar's own profile; otherwise it carries over from the
+                                            ' first interior bar. The PVC test can still change
+                                            ' it.
                                             strPartClass = "PVC Component"
                                         End If
                                         oSpecialInteriorPDLBar.ID = pdlProf
