@@ -546,11 +546,11 @@ Partial Public Class BillOfMaterials
                                         End If
                                         ' Each of the n-1 joints adds one overlap to the total
                                         ' before splitting: (250 + 3*2)/3 = 85.33. The next step
-                                        ' rounds this with step 1.0 and caps it at
+                                        ' rounds this up to a whole inch, 86, and caps it at
                                         ' fMaximumCutstockLength. All pieces get the same length.
                                         Dim fNewPartCutLength As Single = (fCutLength + fTotalLength_AdditionalOverlap * (iSplicePartsCount - 1)) / iSplicePartsCount
-                                        If GeneralMath.Round(fNewPartCutLength, 1.0F, GeneralMath.RoundDirection.Nearest) <= fMaximumCutstockLength Then
-                                            fNewPartCutLength = GeneralMath.Round(fNewPartCutLength, 1.0F, GeneralMath.RoundDirection.Nearest)
+                                        If CSng(Math.Ceiling(fNewPartCutLength)) <= fMaximumCutstockLength Then
+                                            fNewPartCutLength = CSng(Math.Ceiling(fNewPartCutLength))
                                         Else
                                             fNewPartCutLength = fMaximumCutstockLength
                                         End If
