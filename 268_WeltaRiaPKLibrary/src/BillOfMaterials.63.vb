@@ -22,7 +22,7 @@ Partial Public Class BillOfMaterials
                     Dim sFinish As String = GetInstructionValues(oPart.Instructions("Finish Type"))
                     ' The finish suffix is stripped before the lookup, e.g. color "Bronze
                     ' Anodized" with finish "Anodized" becomes "Bronze".
-                    If sTempColor.Contains(" " & sFinish) Then
+                    If sFinish <> "" AndAlso sTempColor.Contains(" " & sFinish) Then
                         sTempColor = sTempColor.Replace(" " & sFinish, "")
                     End If
                     ' Keeps only the text before the first " - ", e.g. "Bronze - Dark" becomes
