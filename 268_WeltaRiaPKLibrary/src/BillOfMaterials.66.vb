@@ -33,7 +33,7 @@ Partial Public Class BillOfMaterials
                     If oSubMultilevelBOM.Instructions("RemoveAssembly") Is Nothing Then
                         For Each oSubMultilevelBOM2 As CommonLibrary.MultilevelBom In oSubMultilevelBOM
                             For Each oSubMultilevelBOM3 As CommonLibrary.MultilevelBom In oSubMultilevelBOM2
-                                If oSubMultilevelBOM3.Instructions("RemoveAssembly") Is Nothing Then
+                                If oSubMultilevelBOM2.Instructions("RemoveAssembly") Is Nothing AndAlso oSubMultilevelBOM3.Instructions("RemoveAssembly") Is Nothing Then
                                     AddFinishedCutstockLumberAssembliesAndParts(Common, Common.Windows(i), oSubMultilevelBOM3)
                                     FilterMultiLevelBOMPartList(oSubMultilevelBOM3.Parts)
                                 End If
