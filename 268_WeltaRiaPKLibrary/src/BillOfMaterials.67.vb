@@ -25,10 +25,9 @@ Partial Public Class BillOfMaterials
                         'Only Add Machine to BOM if Part Orientation includes Bundling Orientation
                         Dim sBundlingOrientation As String = oRow.Item("Bundling Orientation").ToString().ToUpper()
                         Dim bValidBundling As Boolean = False
-                        ' With an empty part orientation, Contains("") is True, so every row
-                        ' for the profile matches here. A row matched here skips the lock and
-                        ' screen checks below.
-                        If sPartType.Contains(sBundlingOrientation) = True Or sPartType = sBundlingOrientation Or sBundlingOrientation.Contains(sPartOrientation) = True Then
+                        ' Rows are matched here on part type only. A row matched here skips
+                        ' the lock and screen checks below.
+                        If sPartType.Contains(sBundlingOrientation) = True Or sPartType = sBundlingOrientation Then
                             bValidBundling = True
                         ElseIf (sPartOrientation.StartsWith("LEFT") = True And sBundlingOrientation.StartsWith("LEFT") = True) Or (sPartOrientation.StartsWith("RIGHT") = True And sBundlingOrientation.StartsWith("RIGHT") = True) Then
                             bValidBundling = True
