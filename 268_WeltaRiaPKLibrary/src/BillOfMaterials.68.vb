@@ -256,14 +256,14 @@ Partial Public Class BillOfMaterials
 					If Not oPart.Instructions("1094W - Cutting Parts List") Is Nothing Then
 						If oPart.Instructions("1094W - Cutting Parts List").Value.Contains(instcutstocknominalthickness) And Not oPart.Instructions("1094W - Cutting Parts List").Value.Contains(CurrentCutstockNominalThickness) Then
 							oPart.Instructions("1094W - Cutting Parts List").Value = oPart.Instructions("1094W - Cutting Parts List").Value.Replace(instcutstocknominalthickness, CurrentCutstockNominalThickness)
-							If Not oPart.Instructions("Cutstock Nominal Thickness") Is Nothing And Not oPart.Instructions("Cutstock Nominal Thickness").Value.Contains(CurrentCutstockNominalThickness) Then oPart.Instructions("Cutstock Nominal Thickness").Value = CurrentCutstockNominalThickness
+							If Not oPart.Instructions("Cutstock Nominal Thickness") Is Nothing AndAlso Not oPart.Instructions("Cutstock Nominal Thickness").Value.Contains(CurrentCutstockNominalThickness) Then oPart.Instructions("Cutstock Nominal Thickness").Value = CurrentCutstockNominalThickness
 						End If
 					End If
 				Else
 					If Not oPart.Instructions("1094F - Saw Parts List") Is Nothing Then
 						If oPart.Instructions("1094F - Saw Parts List").Value.Contains(instcutstocknominalthickness) And Not oPart.Instructions("1094F - Saw Parts List").Value.Contains(CurrentCutstockNominalThickness) Then
 							oPart.Instructions("1094F - Saw Parts List").Value = oPart.Instructions("1094F - Saw Parts List").Value.Replace(instcutstocknominalthickness, CurrentCutstockNominalThickness)
-							If Not oPart.Instructions("Cutstock Nominal Thickness") Is Nothing And Not oPart.Instructions("Cutstock Nominal Thickness").Value.Contains(CurrentCutstockNominalThickness) Then oPart.Instructions("Cutstock Nominal Thickness").Value = CurrentCutstockNominalThickness
+							If Not oPart.Instructions("Cutstock Nominal Thickness") Is Nothing AndAlso Not oPart.Instructions("Cutstock Nominal Thickness").Value.Contains(CurrentCutstockNominalThickness) Then oPart.Instructions("Cutstock Nominal Thickness").Value = CurrentCutstockNominalThickness
 						End If
 					End If
 				End If
@@ -277,9 +277,10 @@ Partial Public Class BillOfMaterials
 				End If
 				If oPart.Instructions("Quantity") Is Nothing = False Then
 					If IsNumeric(oPart.Instructions("Quantity").Value) = True Then
-						' Expects the part to carry Cutstock Nominal Thickness whenever
-						' Quantity is numeric.
-						Dim CurrentCutstockNominalThicknessAssembly As String = oPart.Instructions("Cutstock Nominal Thickness").Value
+						' Uses the part's Cutstock Nominal Thickness, or the derived value
+						' when the part has none.
+						Dim CurrentCutstockNominalThicknessAssembly As String = instcutstocknominalthickness
+						If Not oPart.Instructions("Cutstock Nominal Thickness") Is Nothing Then CurrentCutstockNominalThicknessAssembly = oPart.Instructions("Cutstock Nominal Thickness").Value
 						' Trims the key to its fraction. Example: "8/4 Poplar" becomes "8/4"
 						' and "12/4 Pine" becomes "12/4". Quantities are then summed per
 						' "<fraction> Cutstock Quantity".
