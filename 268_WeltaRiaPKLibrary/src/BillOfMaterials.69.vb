@@ -25,10 +25,10 @@ Partial Public Class BillOfMaterials
             If oFinishedPart.Instructions.Item("Blank Cutstock Template") IsNot Nothing Then
                 If oFinishedPart.Instructions.Item("Cutstock Template") IsNot Nothing Then
                     oFinishedPart.Instructions.Item("Cutstock Template").Value = oFinishedPart.Instructions.Item("Blank Cutstock Template").Value
+                End If
 
-                    If oFinishedPartAssembly.Instructions.Item("Cutstock Template") IsNot Nothing Then
-                        oFinishedPartAssembly.Instructions.Item("Cutstock Template").Value = oFinishedPart.Instructions.Item("Blank Cutstock Template").Value
-                    End If
+                If oFinishedPartAssembly.Instructions.Item("Cutstock Template") IsNot Nothing Then
+                    oFinishedPartAssembly.Instructions.Item("Cutstock Template").Value = oFinishedPart.Instructions.Item("Blank Cutstock Template").Value
                 End If
             End If
         End If
