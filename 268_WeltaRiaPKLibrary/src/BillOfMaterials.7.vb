@@ -241,8 +241,10 @@ Partial Public Class BillOfMaterials
                                     For Each oPart3 As MultilevelBomPart In oMulti_.Parts
                                         ' At this point strSpecialInterior_PartProfile holds the
                                         ' second bar profile if a second part was added, and the
-                                        ' first bar profile otherwise. Every part gets that one
-                                        ' value, including parts added by the surround call.
+                                        ' first bar profile otherwise. Every part except the first
+                                        ' bar part, which already has its own, gets that one value,
+                                        ' including parts added by the surround call.
+                                        If oPart3 Is oPart Then Continue For
                                         AddNewPartInstruction(oPart3, "1091W - Wood Grille Assembly Parts List", strSpecialInterior_PartProfile)
                                     Next
 
