@@ -65,7 +65,9 @@ Partial Public Class BillOfMaterials
                 fOverallWidth = GetInstructionValues_Numeric(oFinishedPartAssembly.Instructions("Overall Cutstock Width"))
 
                 Select Case sCutstockWidth
-                    Case "PROFILE WIDTH - 1.40625", "OVERALL CUTSTOCK WIDTH - 1.75"
+                    Case "PROFILE WIDTH - 1.40625"
+                        oPart.Instructions("Cutstock Width").Value = GeneralMath.Round(fOverallWidth - 1.40625, 0.0625, RoundDirection.Away)
+                    Case "OVERALL CUTSTOCK WIDTH - 1.75"
                         ' The result is rounded up to the next 1/16. Example: an overall width
                         ' of 5 gives 3.25.
                         oPart.Instructions("Cutstock Width").Value = GeneralMath.Round(fOverallWidth - 1.75, 0.0625, RoundDirection.Away)
