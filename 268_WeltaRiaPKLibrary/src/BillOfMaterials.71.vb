@@ -483,9 +483,9 @@ Partial Public Class BillOfMaterials
         oTemplatePartList.Add(New CommonLibrary.MultilevelBomInstruction("Overall Cutstock Width (Fractional Inches)", CutstockWidthFraction))
 
         ' CUTSTOCK THICKNESS
-        Dim sngCutstockThickness = sngPartThickness + sngCutstockWidthAddon
-        ' A numeric profile thickness replaces the sum above with profile thickness plus 1/8. For
-        ' example, 0.75 gives 0.875.
+        Dim sngCutstockThickness = sngPartThickness
+        ' A numeric profile thickness replaces the part thickness above with profile thickness
+        ' plus 1/8. For example, 0.75 gives 0.875.
         If IsNumeric(strProfileThickness) Then
             sngCutstockThickness = CDbl(strProfileThickness) + 0.125
 
