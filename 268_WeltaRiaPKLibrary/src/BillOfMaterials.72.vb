@@ -553,12 +553,12 @@ Partial Public Class BillOfMaterials
                                     End If
                                 Next
 
-                                If oPart.Description.Contains(strOriginalFinishLabel) Then
+                                If strOriginalFinishLabel <> "" AndAlso oPart.Description.Contains(strOriginalFinishLabel) Then
                                     oPart.Description = oPart.Description.Replace(strOriginalFinishLabel, strInstructionValue)
                                 End If
 
                                 'Overwrite Original Species with Substitute Species
-                                If Not oPart.Instructions("Part Type") Is Nothing AndAlso oPart.Instructions("Part Type").Value.Contains(strOriginalFinishLabel) Then
+                                If strOriginalFinishLabel <> "" AndAlso Not oPart.Instructions("Part Type") Is Nothing AndAlso oPart.Instructions("Part Type").Value.Contains(strOriginalFinishLabel) Then
                                     oPart.Instructions("Part Type").Value = oPart.Instructions("Part Type").Value.Replace(strOriginalFinishLabel, strInstructionValue)
                                 End If
                             End If
