@@ -36,7 +36,7 @@ Partial Public Class BillOfMaterials
                         'If part type is Stile grab the row that has the Stile in the description field
                         If oPart.Description.Contains("Stile") And PartDescription <> "Stile Split Edgeband" Then
                             PartDescription = row("Part Type").ToString
-                        ElseIf oPart.Description.ToUpper.Contains("STILE") Or oPart.Description.ToUpper.Contains("STILE SPLIT EDGEBAND") Then
+                        ElseIf PartDescription <> "Stile Split Edgeband" And (oPart.Description.ToUpper.Contains("STILE") Or oPart.Description.ToUpper.Contains("STILE SPLIT EDGEBAND")) Then
                             PartDescription = row("Part Type").ToString
                         End If
                     ' The split edgeband row is chosen only for a finished Pine exterior over a
