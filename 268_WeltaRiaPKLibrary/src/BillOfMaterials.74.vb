@@ -454,7 +454,7 @@ A:
         For ixRow As Integer = oDT.Rows.Count - 1 To 0 Step -1
             ' Every row whose full text equals the selection is kept, so duplicate rows all
             ' survive.
-            If oDT.Rows(ixRow)("Manufacturing Process") <> strSingleRemainingProcess Then
+            If oDT.Rows(ixRow)("Manufacturing Process").ToString() <> strSingleRemainingProcess Then
                 oDT.Rows.RemoveAt(ixRow)
             End If
         Next
