@@ -119,7 +119,7 @@ Partial Public Class BillOfMaterials
             Exit Sub
         ElseIf oDT.Rows.Count > 1 Then
             ' A blank "Frame Fingerjoints" takes the "Fingerjoint Frame" answer.
-            ' strFingerJointFrameYesNo keeps that raw answer, and the M and SG checks read it
+            ' strFingerJointFrameYesNo keeps that raw answer, and the SG check reads it
             ' directly.
             Dim strFrameFingerJointsYesNO As String = GetInstructionValues(oAssembly.Instructions("Frame Fingerjoints"))
             Dim strFingerJointFrameYesNo As String = GetInstructionValues(oAssembly.Instructions("Fingerjoint Frame"))
@@ -703,12 +703,11 @@ Partial Public Class BillOfMaterials
 
                 strError = ""
 
-                ' The frame test reads strFingerJointFrameYesNo, the raw "Fingerjoint Frame"
-                ' assembly answer, so the option and per-jamb overrides applied to
-                ' strFrameFingerJointsYesNO never reach it. M needs different species inside
+                ' The frame test reads strFrameFingerJointsYesNO, the effective frame value
+                ' after the option and per-jamb overrides. M needs different species inside
                 ' and out, fingerjoints, and a part that is not a panel.
                 If strExteriorSpecies <> strInteriorSpecies And _
-                    (strFingerjointStandardSpecify = "Standard Fingerjoints Exterior" Or (bIsSash And strSashFingerJointsYesNO = "Yes") Or (bIsFrame And (strFingerJointFrameYesNo = "Yes" Or strFingerjointStandardSpecify = "Standard Fingerjoints"))) _
+                    (strFingerjointStandardSpecify = "Standard Fingerjoints Exterior" Or (bIsSash And strSashFingerJointsYesNO = "Yes") Or (bIsFrame And (strFrameFingerJointsYesNO = "Yes" Or strFingerjointStandardSpecify = "Standard Fingerjoints"))) _
                     And Not bIsPanel Then 'must have fingerjoints
 
                     'mfg process applies
