@@ -190,7 +190,7 @@ Partial Public Class BillOfMaterials
                     Case Is = "TR"
                         If (PartDescription.Contains("Top") Or PartDescription.Contains("Head")) And _
                             (oParent.Name = "Sash - Top" Or oAssembly.Name.Contains("Top") Or oParent.Name = "Sash") Then
-                            TenonType = DR("Tenon Type") : PartOrientation = "Left Stile-Operating Sash"
+                            TenonType = DR("Tenon Type") : PartOrientation = "Top Rail-Top Sash"
                         End If
                     Case Is = "BR"
                         If (PartDescription.Contains("Bottom") Or PartDescription.Contains("Sill")) And _
