@@ -105,7 +105,7 @@ Partial Public Class BillOfMaterials
                 End Select
             Case "ORS"
                 Select Case slashHinging
-                    Case "Operating - Primary Left"
+                    Case "Operating - Primary Right", "Operating - Primary Left"
                         If oPart.Description.Contains("Right") Then
                             Return True
                         End If
@@ -142,7 +142,7 @@ Partial Public Class BillOfMaterials
             Case "SCR"
                 Select Case slashHinging
                     Case "Operating - Left", "Stationary"
-                        If oPart.Description.Contains("Left") Then
+                        If oPart.Description.Contains("Left") Or (slashHinging = "Stationary" And oPart.Description.Contains("Right")) Then
                             Return True
                         End If
                     Case "Operating - Right", "Stationary"
@@ -583,7 +583,7 @@ Partial Public Class BillOfMaterials
         For iRow As Integer = oDT.Rows.Count - 1 To 0 Step -1
             ' When the part needs "(F)" or "(G)", an "(N)" or "(SG)" row is kept as a
             ' substitute. It is dropped only if another row of the same Part Length already
-            ' carries "(F)" or "(G)". All other rows must match the part's process exactly.
+            ' carries the part's own process. All other rows must match the part's process exactly.
             ' Example: for a "(G)" part with rows 96 (N), 96 (G) and 84 (SG), only 96 (N) is
             ' removed.
             If (oDT.Rows(iRow).Item("Manufacturing Process") = "(N)" Or oDT.Rows(iRow).Item("Manufacturing Process") = "(SG)") _
@@ -594,7 +594,7 @@ Partial Public Class BillOfMaterials
                 ' row removed at a higher index no longer counts.
                 For iRowRemove As Integer = oDT.Rows.Count - 1 To 0 Step -1
                     If ((iRow <> iRowRemove) _
-                        AndAlso (oDT.Rows(iRowRemove).Item("Manufacturing Process") = "(F)" Or oDT.Rows(iRowRemove).Item("Manufacturing Process") = "(G)") _
+                        AndAlso (oDT.Rows(iRowRemove).Item("Manufacturing Process") = strManufacturingProcess) _
                         AndAlso (oDT.Rows(iRow).Item("Part Length") = oDT.Rows(iRowRemove).Item("Part Length"))) Then
                         bRemove = True
                         Exit For
