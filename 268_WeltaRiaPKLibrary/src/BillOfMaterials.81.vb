@@ -279,8 +279,10 @@ Partial Public Class BillOfMaterials
                         BOM_AddRouteCodes(RouteCodes, "Cutting", 74, 0, 0)
                         If oAssembly.Instructions("Lead Time") IsNot Nothing Then
                             ' The cutting lead time is one more than the assembly lead time, for
-                            ' example 4 gives 5. CDbl throws if the value is not numeric.
-                            AddNewAssembyInstruction(oAssembly, "Leadtime Cutting", CDbl(oAssembly.Instructions("Lead Time").Value) + 1)
+                            ' example 4 gives 5. A non-numeric value adds no cutting lead time.
+                            If IsNumeric(oAssembly.Instructions("Lead Time").Value) = True Then
+                                AddNewAssembyInstruction(oAssembly, "Leadtime Cutting", CDbl(oAssembly.Instructions("Lead Time").Value) + 1)
+                            End If
                         End If
                     End If
                 End If
@@ -437,8 +439,9 @@ Partial Public Class BillOfMaterials
                 If oPart.Instructions("Color") IsNot Nothing And oPart.Instructions("Finish Type") IsNot Nothing Then
                     If oPart.SpecialOrder = True Then
                         ' Or and And evaluate every operand, so the Profile instruction is read
-                        ' for every part that reaches this test, whatever its finish type.
-                        If oPart.Instructions("Finish Type").Value.Contains("70% Fluoropolymer") = True Or oPart.Instructions("Finish Type").Value = "Anodized" Or (oPart.Instructions("Profile").Value = "BU705" And oPart.Instructions("Finish Type").Value = "Primed") Or oPart.Instructions("Finish Type").Value = "EPOXY PRIMER" Then
+                        ' for every part that reaches this test, whatever its finish type; a missing
+                        ' Profile instruction does not match.
+                        If oPart.Instructions("Finish Type").Value.Contains("70% Fluoropolymer") = True Or oPart.Instructions("Finish Type").Value = "Anodized" Or (oPart.Instructions("Profile") IsNot Nothing AndAlso oPart.Instructions("Profile").Value = "BU705" And oPart.Instructions("Finish Type").Value = "Primed") Or oPart.Instructions("Finish Type").Value = "EPOXY PRIMER" Then
                             Return True
                         End If
                     End If
