@@ -34,6 +34,7 @@ Partial Public Class BillOfMaterials
         dtExtrusionTemplate = CSSharedFunctions.BOM_GetExtrusionTemplateWithMillPartNumber(LibraryObject, strProfile)
         '04-14-2015
         dtExtrusionTemplate_MillLength = dtExtrusionTemplate.Copy
+        Dim bTemplateMissing As Boolean = (dtExtrusionTemplate.Rows.Count = 0)
         ''''''''''''''''''''
         Dim oMultilevelBomPart_MillExtrusion As TormeVex.MultilevelBomPart
         'Start 6/8/2011 removed T-pointing
@@ -296,7 +297,7 @@ Partial Public Class BillOfMaterials
             oMultilevelBomInstructionList("Vendor Available Length").Value = GetInstructionValues(oMultilevelBomPart_MillExtrusion.Instructions("Part Length"))
         End If
 
-        If oMultilevelBomInstructionList.Count = 0 Then     'rollformed
+        If bTemplateMissing Then     'rollformed
             AddNewPartInstruction(oPart, "MISSING PROFILE IN EXTRUSION TEMPLATES SHAREPOINT LIST", "IF YOU ARE READING THIS, PLEASE ADD THIS PROFILE TO THE LIST, THEN RE-RUN BOM")
         End If
         Return oMultilevelBomInstructionList
