@@ -63,8 +63,8 @@ Partial Public Class BillOfMaterials
             End If
 
             ' A part whose ID is set and differs from its profile is treated as already
-            ' resolved, so only Planner and Length are copied from the item master. Exit Sub
-            ' leaves the whole method, so parts after this one in the list are not visited.
+            ' resolved, so only Planner and Length are copied from the item master. Continue
+            ' For moves on to the next part in the list.
             If Not (partNumber = partProfile Or oPart.ID = "") Then
                 dtResult = CSSharedFunctions.BOM_GetFieldsFromItemMasters(LibraryObject, oPart.ID, New String() {"Planner"})
                 If Not dtResult Is Nothing Then
@@ -82,7 +82,7 @@ Partial Public Class BillOfMaterials
                 If Not dtResult Is Nothing Then
                     If dtResult.Rows.Count > 0 Then
                         If Not dtResult.Rows(0) Is Nothing Then
-                            If Not dtResult.Rows(0)("Length") Is Nothing Then
+                            If Not dtResult.Rows(0)("Length") Is Nothing AndAlso Not IsDBNull(dtResult.Rows(0)("Length")) Then
                                 dTmpPartLength = CSng(dtResult.Rows(0)("Length"))
                                 AddNewPartInstruction(oPart, "Part Length", dTmpPartLength)
                             End If
@@ -90,7 +90,7 @@ Partial Public Class BillOfMaterials
                     End If
                 End If
 
-                Exit Sub
+                Continue For
 
             End If
 
