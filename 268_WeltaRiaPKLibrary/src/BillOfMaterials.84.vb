@@ -147,10 +147,10 @@ Partial Public Class BillOfMaterials
     ' This runs before the finish defaulting below, so only a finish from the instruction or the
     ' head-track question is stripped.
     If GetInstructionValues(oPart.Instructions.Item("Part Not Visible")) = "True" Then
-      If oPart.Description.Contains(sCustomColor) Then
+      If sCustomColor <> "" AndAlso oPart.Description.Contains(sCustomColor) Then
         oPart.Description = oPart.Description.Replace(" " & sCustomColor, "")
       End If
-      If oPart.Description.Contains(sCustomColorFinish) Then
+      If sCustomColorFinish <> "" AndAlso oPart.Description.Contains(sCustomColorFinish) Then
         oPart.Description = oPart.Description.Replace(" " & sCustomColorFinish, "")
       End If
     End If
@@ -544,7 +544,7 @@ Partial Public Class BillOfMaterials
             If sPartType <> "Exterior Casing" Then
               oMillPart.Description = sPartType & " " & sPartColor
               If sCustomColorFinish = "Mica 70% Fluoropolymer" Then
-                oPart.Description &= " Mica"
+                oMillPart.Description &= " Mica"
               End If
               If sPartOrientation <> "Wood Panel" Then
                 If sPartOrientation.Length > 0 Then
@@ -682,7 +682,7 @@ Partial Public Class BillOfMaterials
               If sMillVendor <> "SLIDEWORKS - (99954)" Then
                 AddNewPartInstruction(oPart, "1156W - Mill Parts List", sMillVendor)
               End If
-              If oPart.Description.Contains(sCustomColor) Then
+              If sCustomColor <> "" AndAlso oPart.Description.Contains(sCustomColor) Then
                 oPart.Description = oPart.Description.Replace(sCustomColor, "Mill")
               End If
               If Not oPart.Instructions.Item("Supplier Color Code") Is Nothing Then
@@ -854,7 +854,7 @@ Partial Public Class BillOfMaterials
               If sMillVendor <> "SLIDEWORKS - (99954)" Then
                 AddNewPartInstruction(oPart, "1156W - Mill Parts List", sMillVendor)
               End If
-              If oPart.Description.Contains(sCustomColor) Then
+              If sCustomColor <> "" AndAlso oPart.Description.Contains(sCustomColor) Then
                 oPart.Description = oPart.Description.Replace(sCustomColor, "Mill")
               End If
               If Not oPart.Instructions.Item("Supplier Color Code") Is Nothing Then
