@@ -204,7 +204,7 @@ Partial Public Class BillOfMaterials
                                 If strSupplierColorCode = "" Then
                                     bNoColorCode = True
                                 End If
-                                strExtrusionPartNumber &= "-" & GetInstructionValues(oPart.Instructions("Supplier Color Code"))
+                                strExtrusionPartNumber &= "-" & strSupplierColorCode
                             Else
                                 strColorCode = GetInstructionValues(oPart.Instructions("Milenix Color Code"))
                                 If strColorCode = "" Then
@@ -395,7 +395,7 @@ Partial Public Class BillOfMaterials
                         ' the screen supplier check.
                         If Not (strColor.Contains("Custom") Or strFinish = "Mica 70% Fluoropolymer") And Not bIsCustomForSiteLine Then
                             If CSSharedFunctions.CC_ScreenPurchasedFromQuanex(oWindow) Then
-                                AddNewPartInstruction(oPart, "2207 - Quanex Aluminum Screen Extrusions", strUnitDestination)
+                                AddNewPartInstruction(oPart, "2207W - Quanex Aluminum Screen Extrusions", strUnitDestination)
                             Else
                                 AddNewPartInstruction(oPart, "2071W - Lineal Aluminum Screen Extrusions", strUnitDestination)
                             End If
