@@ -219,7 +219,7 @@ Partial Public Class BillOfMaterials
 
 
         Dim CutToLength As String = GetInstructionValues(oTemplateInstructions("Cut To Length"))
-        If CutToLength Then
+        If CutToLength <> "" AndAlso CBool(CutToLength) Then
             Dim WindowIndex As Integer = 0
             Dim DeliverySequence As Single
             Dim DeliverySequenceString As String
@@ -405,14 +405,13 @@ Partial Public Class BillOfMaterials
                             If Not oPart.Instructions.Item("1144W - Door Sash Metal Parts List") Is Nothing Then
                                 dLengthDecrement = 7.0!
                             End If
-                            dCutLength += dLengthDecrement
-                            If sAvailableLength >= dCutLength And sAvailableLength < dNewCutLength Then
+                            If sAvailableLength >= dCutLength + dLengthDecrement And sAvailableLength < dNewCutLength Then
                                 dNewCutLength = sAvailableLength
                             End If
                         End If
                     Next
                     If dNewCutLength = 999 Then
-                        dNewCutLength = dCutLength
+                        dNewCutLength = dCutLength + dLengthDecrement
                     End If
 
                     ' bug # 691
@@ -436,7 +435,7 @@ Partial Public Class BillOfMaterials
             Else
                 If Not oPart.Instructions("Part Length") Is Nothing Then  ' None /***is used to cover the extrusions that do not have the template assigned yet.
                     ' bug # 410
-                    If bCutToLengthInstructionPresent = True Then
+                    If bCutToLengthInstructionPresent = True AndAlso Not oPart.Instructions.Item("Cut Length (Rounded)") Is Nothing Then
                         ' For cut-to-length vendors, Part Length is copied from Cut Length
                         ' (Rounded) as text.
                         oPart.Instructions("Part Length").Value = oPart.Instructions.Item("Cut Length (Rounded)").Value
