@@ -307,7 +307,7 @@ Partial Public Class BillOfMaterials
                             End If
                         Next
 
-                        For Each Subunit As AWindow In common.Windows(0).SubUnits
+                        For Each Subunit As AWindow In oWindow.SubUnits
                             For Each QuestionGroup As WeltaRia.QuestionGroup In Subunit.QuestionGroups
                                 For Each Question As ParadigmPlus.Question In QuestionGroup.Questions
                                     If Question.Visible Then
@@ -315,7 +315,8 @@ Partial Public Class BillOfMaterials
                                         Select Case Question.QuestionType
                                             Case QuestionTypes.DiscreteValues, QuestionTypes.YesNo
                                                 If Not Question.CurrentAnswer Is Nothing Then strParamaterValue = Question.CurrentAnswer.DisplayName
-                                            Case Question.QuestionType = QuestionTypes.StringValue
+                                            Case QuestionTypes.StringValue
+                                                strParamaterValue = Question.CurrentStringValue
                                                 If IsNumeric(Question.CurrentFloatValue) Then
                                                     Dim strFraction As String = ConvertDecimalToFraction(Question.CurrentFloatValue) & """"
                                                     Dim NewInstruction As New MultilevelBomInstruction(Question.DisplayName & " (Fractional Inches)", strFraction)
