@@ -389,7 +389,7 @@ Partial Public Class BillOfMaterials
                 End If
                 ' The grid pattern is recorded only when the lite division choice is neither
                 ' "None" nor blank.
-                If Not oWindow.Grillepattern Is Nothing AndAlso oWindow.Grillepattern.Visible AndAlso Not (oWindow.Grilleapp.DisplayName = "None" Or oWindow.Grilleapp.DisplayName = "") Then
+                If Not oWindow.Grillepattern Is Nothing AndAlso oWindow.Grillepattern.Visible AndAlso Not oWindow.Grilleapp Is Nothing AndAlso Not (oWindow.Grilleapp.DisplayName = "None" Or oWindow.Grilleapp.DisplayName = "") Then
                     sBackendName = "Grid Pattern" & sElementID
                     sValue = oWindow.Grillepattern.DisplayName
                     If oBOMAssembly.Instructions(sBackendName) Is Nothing Then
