@@ -130,11 +130,10 @@ Partial Public Class BillOfMaterials
                         'A1.5 Interlocks
                         For Each mulResults As CommonLibrary.MultilevelBom In mulComponent
                             If mulResults.Name.Contains("Interlock") Then
-                                ' And evaluates both operands, so Parent Label is read for every
-                                ' interlock, not only on sliding windows. "Sliding Window" is an
-                                ' exact match, so triple sliders take the Sash Cladding Customs
-                                ' branch.
-                                If strCurrentProductName = "Sliding Window" And mulResults.Instructions("Parent Label").Value.Contains("Sash:Keeper") Then
+                                ' Parent Label is read only on sliding windows, and only when the
+                                ' instruction exists. "Sliding Window" is an exact match, so triple
+                                ' sliders take the Sash Cladding Customs branch.
+                                If strCurrentProductName = "Sliding Window" AndAlso Not mulResults.Instructions("Parent Label") Is Nothing AndAlso mulResults.Instructions("Parent Label").Value.Contains("Sash:Keeper") Then
                                     ' if sasn to keeper PDL connetcor subtract instruction
                                     If mulResults.Instructions("Cart Name") Is Nothing Then
                                         ' Unlike most branches, a missing Cart Name is created
@@ -281,7 +280,7 @@ Partial Public Class BillOfMaterials
                                                 Else
                                                     AddAssembyInstructionToAllSubassemblies(mul, mul.Instructions("Cart Name"))
                                                 End If
-                                            ElseIf mulResults.Instructions("Profile").Value = "1124" Then
+                                            ElseIf Not mulResults.Instructions("Profile") Is Nothing AndAlso mulResults.Instructions("Profile").Value = "1124" Then
                                                 If Not mulResults.Instructions("Cart Name") Is Nothing Then
                                                     mulResults.Instructions("Cart Name").Value = "Sash Cladding-Customs"
                                                     For Each mul2 As CommonLibrary.MultilevelBom In mulResults
