@@ -51,7 +51,7 @@ Partial Public Class BillOfMaterials
                 If oBOMSubAssembly.Name.Contains("Frame") Or oBOMSubAssembly.Name.Contains("Sash") Then
 
                     If oAssembly.Instructions("Unit Location ID") IsNot Nothing Then
-                        AddAssembyInstructionToAllSubassemblies(oBOMSubAssembly, oBOMSubAssembly.Instructions("Unit Location ID"))
+                        AddAssembyInstructionToAllSubassemblies(oBOMSubAssembly, oAssembly.Instructions("Unit Location ID"))
                     End If
 
                     For Each oBOMSubAssemblyInner In oBOMSubAssembly
