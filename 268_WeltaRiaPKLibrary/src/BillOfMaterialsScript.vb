@@ -232,7 +232,7 @@ Partial Public Class BillOfMaterials
 
         'Added For BOM Versioning
         If oAssembly.Instructions("Test PK Version") IsNot Nothing Then
-            If CC_IsUserOnDevServer(Common.Windows(0)) = True Then
+            If Common.Windows.Count > 0 AndAlso CC_IsUserOnDevServer(Common.Windows(0)) = True Then
                 DeleteInstructionFromAssembly(oAssembly, oAssembly.Instructions("Test PK Version"))
             End If
         End If
