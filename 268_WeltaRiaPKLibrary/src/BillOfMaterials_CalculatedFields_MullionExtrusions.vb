@@ -88,7 +88,7 @@ Partial Public Class BillOfMaterials : Inherits GeneratedScript_BillOfMaterials
                             ' Pieces per length is the whole number of cuts one stock length
                             ' yields. Example: 144 stock and a 40 cut give 3; quantity 4 gives 4 /
                             ' 3 = 1.333, rounded up to 1.4.
-                            Dim sPiecesPerLength As Single = CSng(Math.Floor(sPartLength / sCutLength))
+                            Dim sPiecesPerLength As Single = CSng(Math.Max(1, Math.Floor(sPartLength / sCutLength)))
                             sPieces = CSng(Math.Ceiling(sPartQty / sPiecesPerLength))
                             Dim sRoundedQty As Single = Round(sPartQty / sPiecesPerLength, 0.1, RoundingDirections.Up)
                             oPart.Value = Round(sPartQty / sPiecesPerLength, 0.1, RoundingDirections.Up)
