@@ -93,12 +93,12 @@ Partial Public Class BillOfMaterials
             tempMultilevelBom = Common.MultiLevelBOM.Item(0)
         End If
 
-        ' AndAlso binds tighter than Or, so this test reads: the name is "Parent Window Assembly
-        ' Instructions", or the name is "Common Instructions" and a "Work Order Type" instruction
-        ' exists. The presence test therefore guards only the second name, while the next
-        ' statement reads .Value for either name. When the whole test fails, no description is
+        ' This test reads: the name is "Parent Window Assembly Instructions" or "Common
+        ' Instructions", and a "Work Order Type" instruction exists. The presence test guards
+        ' both names, since the next statement reads .Value for either name. When the whole test
+        ' fails, no description is
         ' written for this line, but its additional lines are still processed after the End If.
-        If Not tempMultilevelBom Is Nothing AndAlso (tempMultilevelBom.Name = "Parent Window Assembly Instructions" Or tempMultilevelBom.Name = "Common Instructions" _
+        If Not tempMultilevelBom Is Nothing AndAlso ((tempMultilevelBom.Name = "Parent Window Assembly Instructions" Or tempMultilevelBom.Name = "Common Instructions") _
                             AndAlso Not tempMultilevelBom.Instructions("Work Order Type") Is Nothing) Then
 
             Dim sWorkOrderType As String = tempMultilevelBom.Instructions("Work Order Type").Value
@@ -476,7 +476,10 @@ Partial Public Class BillOfMaterials
 
                     Dim WindowProduct As String = GetInstructionValues(CType(tempMultilevelBom, MultilevelBom).Instructions("Product Type"))
 
-                    If WindowProduct.Contains("Sash Kits") Then WindowProduct &= ", " & WorkOrderDescription
+                    If WindowProduct.Contains("Sash Kits") Then
+                        WindowProduct &= ", " & WorkOrderTypeFromDimensionSheet
+                        WorkOrderDescription = ""
+                    End If
 
 
                     ' Two models rename their product. Each replaces a different series name, and
@@ -1647,7 +1650,7 @@ Partial Public Class BillOfMaterials
                     '***************************************************************************************************************************************
                 Case "Wood Part"
                     'BEGIN Fix for Mantis 4809
-                    WorkOrderDescription &= ", "
+                    If Not WorkOrderDescription.EndsWith(", ") Then WorkOrderDescription &= ", "
                     Dim Part2ndCat As String = GetInstructionValues(tempMultilevelBom.Instructions("Part Category"))
                     If Part2ndCat.Length > 0 Then WorkOrderDescription = WorkOrderDescription & Part2ndCat & ", "
 
