@@ -298,7 +298,7 @@ Partial Public Class BillOfMaterials
                     If oRow IsNot Nothing AndAlso oRow("BranchCode") IsNot Nothing AndAlso Not IsDBNull(oRow("BranchCode")) AndAlso oRow("SequenceNumber") IsNot Nothing AndAlso IsNumeric(oRow("SequenceNumber")) AndAlso CInt(oRow("SequenceNumber")) <= 100 AndAlso CInt(oRow("SequenceNumber")) <> 85 Then
                         oArray(0) = oRow("SequenceNumber")
                         oArray(1) = oRow("BranchCode")
-                        oColl.Add(oArray)
+                        oColl.Add(oArray.Clone())
                     End If
                 Next
             End If
