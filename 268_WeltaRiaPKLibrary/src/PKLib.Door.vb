@@ -72,12 +72,11 @@ Partial Public Class BillOfMaterials
 
                 'Look up closest variable length lumber part.
                 Dim oVariableLengthLumberParts As MultilevelBomPartList = LookupTrackpointValue_LumberPartsList(Common, oCutstockPart)
+                Dim oFoundLumberPart As MultilevelBomPart = Nothing
 
                 If oVariableLengthLumberParts.Count > 0 Then
-                    ' Starts as a placeholder SpecialOrderLumber part. If no lumber part in
-                    ' the list passes any of the three tests below, this placeholder receives
-                    ' all the instructions that follow.
-                    Dim oFoundLumberPart As New MultilevelBomPart("SpecialOrderLumber", 1.0F)
+                    ' Starts as Nothing. If no lumber part in the list passes any of the
+                    ' three tests below, special-order lumber is built instead.
                     Dim oLastLumberPart As MultilevelBomPart = oVariableLengthLumberParts(oVariableLengthLumberParts.Count - 1)
                     'foreach lumber part
                     For Each oLumberPart As MultilevelBomPart In oVariableLengthLumberParts
@@ -281,8 +280,9 @@ Partial Public Class BillOfMaterials
                             End If 'End IF check for a Fort Collins Pre-Mill work 
                         End If
                     End If
-                ElseIf oVariableLengthLumberParts.Count = 0 Then
-                    ' No stock lumber matched the species, so special-order lumber is built
+                End If
+                If oFoundLumberPart Is Nothing Then
+                    ' No stock lumber matched the species and thickness, so special-order lumber is built
                     ' from the cutstock dimensions. It is costed in board feet.
                     Dim oNewLumberPart As New MultilevelBomPart("SpecialOrderLumber", 1.0F)
 
@@ -561,7 +561,7 @@ SkipToNexCutStockPart:
 
         'copy the lumber CutStock assembly from the same size 
         For Each oWindowBom As MultilevelBom In Common.MultiLevelBOM
-            For Each oAssembly As MultilevelBom In Common.MultiLevelBOM
+            For Each oAssembly As MultilevelBom In oWindowBom
                 CopyFinishedPartAssembliesFromSimilarAssemblies(oAssembly, oFinishedPartAssembly, oProcessedWoodPart, oTemplateInstructionList)
             Next
             'Copy Assembly for Window 
