@@ -145,8 +145,8 @@ Public Class SwingingOperationAdorner
                     End If
                 Next
                 ' The two lines meet at the apex and form the swing mark.
-                Me.Components.Add(New LineComponent(ptTopLeft, ptBottomCenterOutside, False))
-                Me.Components.Add(New LineComponent(ptBottomLeft, ptBottomCenterOutside, False))
+                Me.Components.Add(New LineComponent(ptTopLeft, ptBottomCenterOutside, True))
+                Me.Components.Add(New LineComponent(ptBottomLeft, ptBottomCenterOutside, True))
 
         End Select
 
