@@ -59,10 +59,14 @@ Public Class DoubleHungParametric
 
         Select Case PropertyName
             Case "Operation"
-                ' Only "Fixed" maps to Fixed. Every other backend name, including TopFixed or
-                ' BottomFixed answers, becomes Operating.
+                ' "Fixed", "TopFixed" and "BottomFixed" map to their own values. Every other
+                ' backend name becomes Operating.
                 If TargetQuestion.CurrentAnswer.BackendName = "Fixed" Then
                     Operation = DoubleHungOperations.Fixed
+                ElseIf TargetQuestion.CurrentAnswer.BackendName = "TopFixed" Then
+                    Operation = DoubleHungOperations.TopFixed
+                ElseIf TargetQuestion.CurrentAnswer.BackendName = "BottomFixed" Then
+                    Operation = DoubleHungOperations.BottomFixed
                 Else
                     Operation = DoubleHungOperations.Operating
                 End If
@@ -75,8 +79,7 @@ Public Class DoubleHungParametric
 
         Select Case PropertyName
             Case "Operation"
-                ' A TopFixed or BottomFixed value never equals the name of the answer that loads
-                ' back as Operating, so these values keep reporting a sync.
+                ' A sync is reported whenever the answer's name differs from the current value.
                 If TargetQuestion.CurrentAnswer.BackendName <> Operation.ToString Then Return True
         End Select
 
