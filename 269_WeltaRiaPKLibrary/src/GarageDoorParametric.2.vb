@@ -25,7 +25,7 @@ Public Class GarageDoorSectionParametric
             ' loop bound.
             If value > 0 AndAlso m_sngNumberOfPanels <= 0.0F Then
                 Panels = New List(Of GarageDoorPanelParametric)
-                For i As Integer = 0 To value - 1
+                For i As Integer = 0 To CType(value, Integer) - 1
                     Dim oNewPanel As New GarageDoorPanelParametric
                     SetSubUnitAttributes(oNewPanel, i)
                     Panels.Add(oNewPanel)
@@ -34,7 +34,7 @@ Public Class GarageDoorSectionParametric
             Else
                 If value <> m_sngNumberOfPanels Then
                     If Panels.Count < value Then
-                        For i As Integer = Panels.Count To value - 1
+                        For i As Integer = Panels.Count To CType(value, Integer) - 1
                             Dim oNewPanel As New GarageDoorPanelParametric
                             SetSubUnitAttributes(oNewPanel, i)
                             Panels.Add(oNewPanel)
@@ -45,7 +45,7 @@ Public Class GarageDoorSectionParametric
                         ' Going from 5 to 3 removes index 3 twice, so panels 0 to 2 are kept
                         ' and the panels after them are dropped.
                         Dim iRemoveIndex As Integer = CType(value, Integer)
-                        While Panels.Count <> value
+                        While Panels.Count > iRemoveIndex
                             Dim oToRemove As GarageDoorPanelParametric = Panels(iRemoveIndex)
                             Panels.Remove(oToRemove)
                             OnSubParametricRemoved(oToRemove)
