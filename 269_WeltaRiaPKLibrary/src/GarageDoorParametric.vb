@@ -346,10 +346,14 @@ Public Class GarageDoorParametric
 
         Dim oSource As GarageDoorParametric = TryCast(SourceObject, GarageDoorParametric)
         If Not oSource Is Nothing Then
-            ' The source's list is assigned by reference before the count. If this instance's
-            ' count was zero, the setter then replaces it with a fresh list of new sections.
-            Sections = oSource.Sections
+            ' The count is set first, so this instance keeps its own list and section objects.
+            ' Each section then takes the settings of the source's section at the same index.
             NumberOfSections = oSource.NumberOfSections
+            If Not Sections Is Nothing AndAlso Not oSource.Sections Is Nothing Then
+                For i As Integer = 0 To Math.Min(Sections.Count, oSource.Sections.Count) - 1
+                    Sections(i).CopyFromExisting(oSource.Sections(i))
+                Next
+            End If
         End If
 
     End Sub
