@@ -544,13 +544,13 @@ Partial Public Class NonCS_Description : Inherits VSAPKLibrary
 
         If window.PerformanceRatingValues.Contains("CPD") Then
             window.PerformanceRatingValues("CPD").DisplayTextValue = CPD
-            window.PerformanceRatingValues("CPD").NotSet = UValue.Equals(-1.0F)
+            window.PerformanceRatingValues("CPD").NotSet = String.IsNullOrEmpty(CPD)
         Else
             workingRatingValue = New PerformanceRatingValue
             workingRatingValue.DefinitionBackendName = "CPD"
             workingRatingValue.DisplayTextValue = CPD.ToString()
             workingRatingValue.NotApplicable = False
-            workingRatingValue.NotSet = UValue.Equals(-1.0F)
+            workingRatingValue.NotSet = String.IsNullOrEmpty(CPD)
             workingRatingValue.Type = PerformanceRatingValueType.PerformanceRatingValue
             window.PerformanceRatingValues.Add(workingRatingValue)
         End If
