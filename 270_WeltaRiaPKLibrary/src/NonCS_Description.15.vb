@@ -152,7 +152,7 @@ Partial Public Class NonCS_Description
                             ' from the glass being described, and is only added when that glass
                             ' has radius bars.
                             Dim hubTypeQuestion As Question = currentWindow.glass(0).Questions(GRILLE_QUESTION_HUB_TYPE)
-                            If Not IsNothing(hubTypeQuestion) AndAlso CountOfRadiusBarsQuestion.CurrentFloatValue > 0 Then
+                            If Not IsNothing(hubTypeQuestion) AndAlso Not CountOfRadiusBarsQuestion Is Nothing AndAlso CountOfRadiusBarsQuestion.CurrentFloatValue > 0 Then
                                 patternName = patternName & GRILLE_HUB_TYPE_CONJUNCTION & hubTypeQuestion.CurrentStringValue
                             End If
                         End If
