@@ -421,7 +421,7 @@ Partial Public Class NonCS_Description
                 End If
 
                 'Apply fractions/decimals here
-                If IsNumeric(strTemp2) Then
+                If IsNumeric(strTemp2) AndAlso strTemp2 <> "NaN" Then
                     'no need to convert if the value is reported as a Decimal
                     If blnReportAsDecimal Then
                         If blnRoundDimensions Then
