@@ -472,7 +472,7 @@ Partial Public Class NonCS_Description
         Select Case oD.QuestionType
             Case QuestionTypes.NumericQuestion
                 ' Use the value instead of a formatted string
-                sDimensionName = oD.Value.ToString
+                sDimensionAnswer = oD.Value.ToString
                 sAnswerDisplay = oD.Value.ToString
             Case QuestionTypes.MultipleChoice
                 If oD.CurrentAnswer IsNot Nothing Then
