@@ -135,7 +135,7 @@ Partial Public Class NonCS_Description
                 DescGroup.Teir = Teir
                 ' Links to the first group in the list, which is the dimensions group added
                 ' above when the windowset has dimensions.
-                DescGroup.AssociatedDescGroup = rtnValue(0)
+                If rtnValue.Count > 0 Then DescGroup.AssociatedDescGroup = rtnValue(0)
                 For Each Question In windowset.LayoutQuestions
                     If Question.Visible AndAlso Question.CurrentAnswer IsNot Nothing Then
                         DescLine = New System.Text.StringBuilder
@@ -159,7 +159,7 @@ Partial Public Class NonCS_Description
                         ' Passing "Window" as the unit type lets the window builder add its
                         ' grille section. Window groups sit one tier below the windowset and
                         ' link to its first group.
-                        rtnValue.AddRange(Me.BuildWindowDescList(windowset.Windows(itmX), itmX + 1, WindowTeir, rtnValue(0), "Window"))
+                        rtnValue.AddRange(Me.BuildWindowDescList(windowset.Windows(itmX), itmX + 1, WindowTeir, If(rtnValue.Count > 0, rtnValue(0), Nothing), "Window"))
                     End If
                 Next
             End If
@@ -230,7 +230,7 @@ Partial Public Class NonCS_Description
                         DescGroup = New DescriptionGroup(UnitIndex.ToString, sUnit, DescGroupCount, QGroup.Name, DescSeparator)
                         DescGroup.Teir = Teir
                         If AssociatedDescGroup Is Nothing Then
-                            DescGroup.AssociatedDescGroup = rtnValue(0)
+                            DescGroup.AssociatedDescGroup = If(rtnValue.Count > 0, rtnValue(0), Nothing)
                         Else
                             DescGroup.AssociatedDescGroup = AssociatedDescGroup
                         End If
@@ -259,7 +259,7 @@ Partial Public Class NonCS_Description
                 DescGroup = New DescriptionGroup(UnitIndex.ToString, sUnit, DescGroupCount, GRILLE_SECTION_NAME, DescSeparator)
                 DescGroup.Teir = Teir
                 If AssociatedDescGroup Is Nothing Then
-                    DescGroup.AssociatedDescGroup = rtnValue(0)
+                    DescGroup.AssociatedDescGroup = If(rtnValue.Count > 0, rtnValue(0), Nothing)
                 Else
                     DescGroup.AssociatedDescGroup = AssociatedDescGroup
                 End If
@@ -303,10 +303,10 @@ Partial Public Class NonCS_Description
         End If
         ' Sub-units go one tier down, are numbered from 1 within this window, and link to the
         ' first group built for this window.
-        If window.SubUnits IsNot Nothing AndAlso window.SubUnits.Count > 0 Then
+        If window IsNot Nothing AndAlso window.SubUnits IsNot Nothing AndAlso window.SubUnits.Count > 0 Then
             Dim WindowTeir As Integer = Teir + 1
             For itmX = 0 To window.SubUnits.Count - 1
-                rtnValue.AddRange(Me.BuildWindowDescList(window.SubUnits(itmX), itmX + 1, WindowTeir, rtnValue(0)))
+                rtnValue.AddRange(Me.BuildWindowDescList(window.SubUnits(itmX), itmX + 1, WindowTeir, If(rtnValue.Count > 0, rtnValue(0), Nothing)))
             Next
         End If
         Return rtnValue
