@@ -16,7 +16,7 @@ Partial Public Class NonCS_Description
                                                                "KEYDISPLAY,VALUEDISPLAY,ORDER,VALUEPREFIX,VALUESUFFIX," & _
                                                                "VISIBLE,HEADERVISIBLE,HEADERTEXT," & _
                                                                "HEADERCHARACTERS,COMBINEDUPLICATESEGMENTS," & _
-                                                               "SHOWPREFIXONSINGLESEGMENT,LINEFEEDSBETWEENSEGMENTS, " & _
+                                                               "SHOWPREFIXONSINGLESEGMENT,LINEFEEDSBETWEENSEGMENTS," & _
                                                                "SEGMENTPREFIX,TOKENREPLACEMENT,DELIMITER,ENDOFLINE,SHOWBLANKVALUE," & _
                                                                "REPORTASDECIMAL,ROUNDVALUES,ROUNDINGTOLERANCE," & _
                                                                "CONVERTPARSABLEITEMTOFRACTION,"
