@@ -73,10 +73,10 @@ Partial Public Class NonCS_Description
         IncludeCategorySetting = "-1"
 
         If Source.SourceType = DescriptionSourceType.Windowgroup Then
-            MainDescriptionSectionMaxDepthSetting = ""
-            AnswerSubSectionMaxDepthSetting = ""
-            QuestionSubSectionMaxDepthSetting = ""
-            IncludeCategorySetting = ""
+            MainDescriptionSectionMaxDepthSetting = "7"
+            AnswerSubSectionMaxDepthSetting = "8"
+            QuestionSubSectionMaxDepthSetting = "9"
+            IncludeCategorySetting = "-1"
         End If
 
         'Issue 198
