@@ -538,8 +538,8 @@ Partial Public Class NonCS_Description
             ' item name also counts.
             rgRows = From oAttrRow As PKDataAccess.AttributeRecord In Me.m_lstOverallTable _
                       Where oAttrRow.Attr1 = SectionName AndAlso _
-                            oAttrRow.Attr2 = ItemName OrElse _
-                            oAttrRow.Attr2 = sProdInclude _
+                            (oAttrRow.Attr2 = ItemName OrElse _
+                            (sProdInclude <> String.Empty AndAlso oAttrRow.Attr2 = sProdInclude)) _
                        Select oAttrRow
 
             For Each oRow As PKDataAccess.AttributeRecord In rgRows
