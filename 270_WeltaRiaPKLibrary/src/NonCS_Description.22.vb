@@ -936,8 +936,7 @@ Partial Public Class NonCS_Description
         Public Function GetItemsByName(ByVal ItemName As String) As List(Of DescriptionItem)
             Dim retList As New List(Of DescriptionItem)
             For Each seg In Me.Items
-                ' Every segment must hold at least one item, since GetItemByName needs its
-                ' dictionary. Segments without the named item are skipped.
+                ' Segments without the named item, including empty ones, are skipped.
                 Dim x = seg.Items.GetItemByName(ItemName)
                 If x IsNot Nothing Then
                     retList.Add(x)
@@ -990,10 +989,12 @@ Partial Public Class NonCS_Description
         ''' </summary>
         Public Function GetItemByName(ByVal Key As String) As DescriptionItem
             Dim desc As DescriptionItem = Nothing
-            ' The base Dictionary stays Nothing until the first item is added, so this lookup
-            ' needs a list with at least one item. A Nothing key also throws. A key that is not
+            ' The base Dictionary stays Nothing until the first item is added, so an empty list
+            ' returns Nothing. A Nothing key throws once the list has items. A key that is not
             ' found returns Nothing.
-            Dictionary.TryGetValue(Key, desc)
+            If Dictionary IsNot Nothing Then
+                Dictionary.TryGetValue(Key, desc)
+            End If
             Return desc
         End Function
     End Class
