@@ -438,7 +438,7 @@ Partial Public Class NonCS_Description
                         ' delimiter "," and "AAAAAA,BBBBBB,CC", the result is "AAAAAA", then
                         ' LineIndent, then "BBBBBB,CC".
                         If pnLineCounter > mDescLength AndAlso poSB.Length > 0 Then
-                            pnLineCounter = 0
+                            pnLineCounter = sTemp(j).Length
                             poSB.Append(LineIndent)
                         ElseIf poSB.Length > 0 Then
                             poSB.Append(psChar)
@@ -578,7 +578,7 @@ Partial Public Class NonCS_Description
         Private Function BuildGroupedUnitIndexNew(ByVal Descgroup As DescriptionGroup, ByVal PreviousDescGroup As DescriptionGroup) As String
             Dim sBuild As New System.Text.StringBuilder
             If Descgroup IsNot Nothing Then
-                If Descgroup.UnitType <> PreviousDescGroup.UnitIndex Then
+                If Descgroup.UnitType <> PreviousDescGroup.UnitType Then
                     sBuild.Append("-")
                     sBuild.Append(Descgroup.UnitIndex)
                 End If
@@ -623,14 +623,16 @@ Partial Public Class NonCS_Description
             sbUnitIndexBuilder.Append(DescGroup.OrginalUnitIndex)
 
             ' BuildUnitIndexKey walks up the parent chain. It adds "-" and a parent's original
-            ' index only where the UnitType changes. The string is then reversed so the
+            ' index only where the UnitType changes. The parts are then reversed so the
             ' outermost unit comes first: index 2 under a parent of another type with index 1
             ' builds "2-1" and yields "1-2".
             If DescGroup.AssociatedDescGroup IsNot Nothing Then
                 sbUnitIndexBuilder.Append(BuildUnitIndexKey(DescGroup.AssociatedDescGroup, DescGroup))
             End If
 
-            sUnitKey = ReverseString(sbUnitIndexBuilder.ToString)
+            Dim sParts() As String = sbUnitIndexBuilder.ToString.Split("-"c)
+            Array.Reverse(sParts)
+            sUnitKey = String.Join("-", sParts)
 
             DescGroup.UnitIndexKey = sUnitKey
         End Sub
