@@ -182,10 +182,11 @@ Partial Public Class NonCS_Description
                     ' after the call.
                     value.UniqueID += 1
                 Loop While ContainsKey(value.Key)
+                key = value.Key
             End If
             ' it seems like we've done all we can do to make a unique key....
             ' now we add the value in as usual.
-            MyBase.Add(value.Key, value)
+            MyBase.Add(key, value)
         End Sub
 
     End Class
