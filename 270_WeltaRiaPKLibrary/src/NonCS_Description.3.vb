@@ -199,7 +199,7 @@ Partial Public Class NonCS_Description
                                     ' stay among the leftover questions.
                                     If HorizontalBarsQuestion IsNot Nothing Then
 
-                                        If GrilleLayoutText.Length > 0 Then GrilleLayoutStringBuilder.Append(" ")
+                                        If GrilleLayoutStringBuilder.Length > 0 Then GrilleLayoutStringBuilder.Append(" ")
 
                                         Dim CurrentBars As String = String.Empty
 
