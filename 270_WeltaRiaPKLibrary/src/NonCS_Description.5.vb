@@ -408,9 +408,9 @@ Partial Public Class NonCS_Description
                     For Each ProductSegment As DescriptionSegment In ProductSection.Segments
                         Dim ProductTypeItem As DescriptionItem = ProductSegment.Items.GetItemByName(ITEM_KEY_PRODUCT_TYPE)
                         Dim BaseTypeItem As DescriptionItem = ProductSegment.Items.GetItemByName(ITEM_KEY_BASE_TYPE)
-                        ' Only windowset segments one unit wide that carry both items switch
-                        ' to ProductType. All other segments keep whatever visibility they
-                        ' already had, because this branch sets nothing for them.
+                        ' Windowset segments one unit wide that carry both items switch to
+                        ' ProductType, and wider ones show BaseType. All other segments keep
+                        ' whatever visibility they already had.
                         If ProductTypeItem IsNot Nothing AndAlso BaseTypeItem IsNot Nothing Then
                             If ProductSegment.KeyType = SegmentKeyType.Windowset Then
                                 ' TryCast yields Nothing for a key of another type, which
@@ -419,6 +419,9 @@ Partial Public Class NonCS_Description
                                 If ProdWindowset IsNot Nothing AndAlso ProdWindowset.NumberWide = 1 Then
                                     ProductTypeItem.Visible = True
                                     BaseTypeItem.Visible = False
+                                ElseIf ProdWindowset IsNot Nothing Then
+                                    ProductTypeItem.Visible = False
+                                    BaseTypeItem.Visible = True
                                 End If
                             End If
                         End If
