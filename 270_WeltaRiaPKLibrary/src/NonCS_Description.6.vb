@@ -91,7 +91,7 @@ Partial Public Class NonCS_Description
                             Case "DIMENSIONANSWERNAME", "QUESTIONANSWERNAME", TABLE_ITEM_COMMAND_ITEM_VALUE_DISPLAY
                                 ' If the subitemvalueid does not match, then we need to skip it 
                                 ' but unless we specified the specific one, it will always match
-                                If (Not NextItem.ValueID = AttrSubItemValueID) Then
+                                If (AttrSubItemValueID.Length > 0 AndAlso Not NextItem.ValueID = AttrSubItemValueID) Then
                                     ' This skips only the current item. The loop goes on with
                                     ' the next item of the same question.
                                     Continue For
@@ -104,7 +104,7 @@ Partial Public Class NonCS_Description
                                 Dim QADisplayAnswer As String
                                 ' If the subitemvalueid does not match, then we need to skip it 
                                 ' but unless we specified the specific one, it will always match
-                                If (Not NextItem.ValueID = AttrSubItemValueID) Then
+                                If (AttrSubItemValueID.Length > 0 AndAlso Not NextItem.ValueID = AttrSubItemValueID) Then
                                     Continue For
                                 End If
                                 ' The setting must contain exactly one "=". For example,
