@@ -337,7 +337,6 @@ Partial Public Class NonCS_Description
                         Case PARTIAL_DESCRIPTION_COMMAND_NEW_LINE
                             Dim newLine As New DescriptionItem
                             ' The same AttrValue gives both the item order and the section order.
-                            newLine.Order = Convert.ToInt32(DescriptionFormatRecord.AttrValue)
                             newLine.Visible = True
                             newLine.EndOfLine = True
                             newLine.DisplayType = ItemDisplayType.ValueOnly
@@ -347,6 +346,7 @@ Partial Public Class NonCS_Description
                             Dim orderNumberValue As String = DescriptionFormatRecord.AttrValue
                             Dim orderNumber As Integer
                             If Integer.TryParse(orderNumberValue, orderNumber) Then
+                                newLine.Order = orderNumber
                                 ' AttrValue "5" gives a section named "NewLine_5" at order 5. The
                                 ' section holds one always-visible, value-only item that ends the
                                 ' line.
