@@ -124,7 +124,7 @@ Partial Public Class NonCS_Description
         ' that key in their Attr3, and when a key has several rows, all of them must hold.
         Dim actionRows = From action As AttributeRecord In conditionRows _
                          Where action.Attr1.Contains(PathDescActionSectionPrefix) _
-                               OrElse action.AttrName.Contains(PathDescActionItemSectionPrefix) _
+                               OrElse action.Attr1.Contains(PathDescActionItemSectionPrefix) _
                          Select action
 
         For Each action As AttributeRecord In actionRows
