@@ -267,7 +267,7 @@ Partial Public Class BillOfMaterials
                                         End If
                                 End Select
                             Case Else
-                                If oPart.Instructions("Actual Allocation Method") Is Nothing Then
+                                If oPart.Instructions("Actual Allocation Method-Trackpoint") Is Nothing Then
                                     pvalue = GeneralMath.Round(cutLength / partLength * qty, 0.01, GeneralMath.RoundDirection.Up) * 1.2
                                 End If
                         End Select
