@@ -264,4 +264,60 @@ Public Class BillOfMaterialsClassTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AGlazingBeadWithAnEmptyProfileLeavesTheOtherBeadsWoodPartsCounted()
+        Using database As New LocalDatabase()
+            Dim unit As AWindow = UnitOfType(database, "Complete Unit")
+            ' A sash holding two wood glazing beads, the first one's profile left empty.
+            Dim sash As New MultilevelBom("Sash", 1)
+            Dim beads As New Generic.List(Of MultilevelBom)
+            For Each profile In {"", "1609"}
+                Dim bead As New MultilevelBom("Glazing Bead", 1)
+                bead.Instructions.Add(New MultilevelBomInstruction("Manufacturing Process", "Wood"))
+                bead.Instructions.Add(New MultilevelBomInstruction("Profile", profile))
+                bead.Parts.Add(New MultilevelBomPart("MakeToOrderWoodPart", 1) With {.Description = "Glazing Bead"})
+                sash.Add(bead)
+                beads.Add(bead)
+            Next
+            Dim bill As New MultilevelBom("Unit", 1)
+            bill.Add(sash)
+            unit.MultiLevelBOM.Add(bill)
+
+            ' As the bill of materials runs it, by library ID.
+            unit.LibraryObject.RunPKLibraryClassFunction(240, "BillOfMaterials", "GroupWoodPartsInAssembliesWithSameProfile", New Object() {unit.ParentCommon})
+
+            Assert.Null(beads(0).Instructions.Item("Assembly Part Count"))
+            Assert.Equal(1, CInt(beads(1).Instructions.Item("Assembly Part Count").Value))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ALatitudeEyebrowsTempHeadTakesTheSillsLengthWhileTheHeadAndItsRadiusJambKeepTheirOwn()
+        Using database As New LocalDatabase()
+            Dim unit As AWindow = NewUnit(database, "Eyebrow", "Latitude Series")
+            unit.ProductTypeID = 9
+            unit.Shape = WindowTypes.sbwEyebrow
+            Dim frame As New MultilevelBom("Frame", 1)
+            For Each piece In {New String() {"Frame Sill", "60"}, New String() {"Frame Head", "72"}}
+                Dim part As New MultilevelBomPart("EB-1", 1) With {.Description = piece(0)}
+                For Each instruction In {New MultilevelBomInstruction("SAW Process Code", "S1"), New MultilevelBomInstruction("Cut Length", piece(1)),
+                                         New MultilevelBomInstruction("Cut Length (Fractional Inches)", piece(1) & """")}
+                    part.Instructions.Add(instruction)
+                Next
+                frame.Parts.Add(part)
+            Next
+            Dim bill As New MultilevelBom("Unit", 1)
+            bill.Add(frame)
+            unit.MultiLevelBOM.Add(bill)
+            Dim bom As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
+
+            bom.GetType().GetMethod("CreateExtraHeadJambPart", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bom, New Object() {unit.ParentCommon})
+
+            Dim length = Function(description As String) CStr(frame.Parts.Cast(Of MultilevelBomPart).Single(Function(p) p.Description = description).Instructions.Item("Cut Length").Value)
+            Assert.Equal("60", length("Frame Head Temp"))
+            Assert.Equal("72", length("Frame Head Radius"))
+            Assert.Equal("72", length("Frame Head"))
+        End Using
+    End Sub
+
 End Class
