@@ -320,4 +320,70 @@ Public Class BillOfMaterialsClassTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AFinishedPartTemplatesSubstituteSpeciesLeavesAPartWithNoSpeciesAsItIsAndAppliesTheRest()
+        Using database As New LocalDatabase()
+            Dim unit As AWindow = UnitOfType(database, "Complete Unit")
+            Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
+            bill.LibraryObject = unit.LibraryObject
+            ' Profile 1609's one finished part template row, as the library caches the shared functions' queries.
+            Dim columns As String = "ID, TemplateName, PartType, ManufacturingProcess, PrimaryMoulder, PrimaryTenoner, AlternateMoulders, RunTime, MoulderInstructions, TenonerInstructions, CutstockTemplate, TenonBeforeMould, NoTenon, Resaw, OverallCutstockThickness, OverallCutstockWidth, LeadtimeCutting, SpeciesOrientation, CutstockWidthAddon, MaxPartWidth, SubstituteSpecies, MouldAsBLANK, BlankProfile, BlankCutstockTemplate, BlankCNC, SeparateByOrientation, Treated, Primed, Visibility, PairOnTenoner, MaximumLength, MaximumGrade, LegacyProfileNumber, FinishedPartProfile"
+            Dim templates As New System.Data.DataTable
+            For Each column In columns.Split({", "}, StringSplitOptions.None)
+                templates.Columns.Add(column)
+            Next
+            Dim row = templates.Rows.Add()
+            row("ID") = "7" : row("ManufacturingProcess") = "M - Mixed" : row("MaxPartWidth") = "10" : row("SubstituteSpecies") = "Cherry" : row("MaximumLength") = "96" : row("LegacyProfileNumber") = "1609"
+            unit.LibraryObject.PropertyBag(" SELECT " & columns & " FROM Milenix_SP_WoodParts_FinishedPartTemplates WHERE MaxPartWidth >= 0 AND (LegacyProfileNumber LIKE '1609' OR FinishedPartProfile LIKE '1609')") = templates
+            ' A part with no species instruction.
+            Dim jamb As New MultilevelBomPart("Jamb", 1) With {.Description = "Head Jamb"}
+            jamb.Instructions.Add(New MultilevelBomInstruction("Profile", "1609"))
+
+            Dim template As MultilevelBomInstructionList = bill.GetType().GetMethod("LookupSharepointValue_FinishedPartTemplate", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill,
+                New Object() {unit.ParentCommon, unit, New MultilevelBom("Frame", 1), jamb})
+
+            Assert.Equal("Head Jamb", jamb.Description)
+            Assert.Equal("96", template.Item("Maximum Length").Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AFinishedPineOverOakStileKeepsItsSplitEdgebandTemplateListedBeforeThePlainStile()
+        Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
+        Dim stile As New MultilevelBomPart("Stile", 1) With {.Description = "Left Stile"}
+        For Each instruction In {New MultilevelBomInstruction("Exterior Species", "Pine"), New MultilevelBomInstruction("Exterior Finish", "Primed"), New MultilevelBomInstruction("Interior Species", "Oak")}
+            stile.Instructions.Add(instruction)
+        Next
+        Dim templates As New System.Data.DataTable
+        templates.Columns.Add("Part Type")
+        templates.Rows.Add("Stile Split Edgeband")
+        templates.Rows.Add("Stile")
+
+        bill.GetType().GetMethod("FinishedPartTemplate_GetPartType", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill, New Object() {Nothing, Nothing, stile, templates})
+
+        Assert.Equal("Stile Split Edgeband", CStr(Assert.Single(templates.Rows)("Part Type")))
+    End Sub
+
+    <Fact>
+    Public Sub AStockedGPartKeepsTheNRowOfALengthThatHasNoGRowButAnFRow()
+        Using database As New LocalDatabase()
+            Dim unit As AWindow = UnitOfType(database, "Complete Unit")
+            Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
+            Dim rail As New MultilevelBomPart("Rail", 1) With {.Description = "Top Rail"}
+            For Each instruction In {New MultilevelBomInstruction("Template Name", "1609 Rail (G)"), New MultilevelBomInstruction("Part Type", "Rail")}
+                rail.Instructions.Add(instruction)
+            Next
+            Dim stocked As New System.Data.DataTable
+            stocked.Columns.Add("Manufacturing Process")
+            stocked.Columns.Add("Part Length")
+            stocked.Rows.Add("(F)", "96")
+            stocked.Rows.Add("(N)", "96")
+
+            bill.GetType().GetMethod("GetStockedFinishedParts_CheckManufacturingProcess", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill, New Object() {unit.ParentCommon, unit, rail, stocked})
+
+            ' The N row stands in for the G part that no 96" row gives.
+            Assert.Equal("(N)", CStr(Assert.Single(stocked.Rows)("Manufacturing Process")))
+        End Using
+    End Sub
+
 End Class
