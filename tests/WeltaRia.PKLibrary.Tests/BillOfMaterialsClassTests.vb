@@ -386,4 +386,51 @@ Public Class BillOfMaterialsClassTests
         End Using
     End Sub
 
+    ''' <summary>Runs one of 268's bill of materials' own steps, as the bill runs it on its parts and assemblies.</summary>
+    Private Shared Sub RunBillStep(ByVal name As String, ByVal ParamArray args As Object())
+        Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
+        bill.GetType().GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill, args)
+    End Sub
+
+    <Fact>
+    Public Sub ASpecialOrderDoorSashExtrusionIsBoughtInTheShortestStockLengthSevenInchesOverItsCut()
+        Dim part As New MultilevelBomPart("AluminumExtrusion", 1, True) With {.Description = "Door Sash Stile"}
+        For Each instruction In {New MultilevelBomInstruction("Cut Length (Rounded)", "146"), New MultilevelBomInstruction("Part Length", "146"),
+                                 New MultilevelBomInstruction("1144W - Door Sash Metal Parts List", "Yes")}
+            part.Instructions.Add(instruction)
+        Next
+        Dim template As New MultilevelBomInstructionList
+        template.Add(New MultilevelBomInstruction("Vendor Available Length(s)", "144;156;192"))
+
+        RunBillStep("AddPartLengthAluminumExtrusions", Nothing, part, template)
+
+        ' 146" and the door sash's 7" fit the 156" stock.
+        Assert.Equal("156", part.Instructions.Item("Part Length").Value)
+    End Sub
+
+    <Fact>
+    Public Sub AnExtrusionWhoseTemplateLeavesCutToLengthBlankGetsNoDeliverySequence()
+        Dim part As New MultilevelBomPart("AluminumExtrusion", 1)
+        Dim template As New MultilevelBomInstructionList
+        template.Add(New MultilevelBomInstruction("Cut To Length", ""))
+
+        RunBillStep("AddDeliverySequencePartInstructionToAluminumExtrusionParts", Nothing, Nothing, part, template)
+
+        Assert.Null(part.Instructions.Item("Delivery Sequence"))
+    End Sub
+
+    <Fact>
+    Public Sub AUnitsLocationIdReachesItsFramesCutParts()
+        Dim unitBom As New MultilevelBom("Unit", 1)
+        unitBom.AddMultiLevelInstruction("Unit Location ID", "A1")
+        Dim frame As New MultilevelBom("Frame", 1)
+        Dim cutParts As New MultilevelBom("Frame Cut Parts", 1)
+        frame.Add(cutParts)
+        unitBom.Add(frame)
+
+        RunBillStep("AddHinging_UnitLocationIDOnSubAssemblies", Nothing, unitBom, "")
+
+        Assert.Equal("A1", cutParts.Instructions.Item("Unit Location ID")?.Value)
+    End Sub
+
 End Class
