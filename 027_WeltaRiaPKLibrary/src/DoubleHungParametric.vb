@@ -89,11 +89,14 @@ Public Class DoubleHungParametric : Inherits AHungParametric
 
         Select Case PropertyName
             Case "Operation"
-                ' Only "Fixed" and "Operating" can come from the question. Every other answer
-                ' becomes Operating, so TopFixed and BottomFixed are only reachable from code
-                ' or saved data.
+                ' "Fixed", "TopFixed" and "BottomFixed" map to their own values, as
+                ' SyncToAssignedQuestion writes them. Every other answer becomes Operating.
                 If TargetQuestion.CurrentAnswer.BackendName = "Fixed" Then
                     Operation = DoubleHungOperations.Fixed
+                ElseIf TargetQuestion.CurrentAnswer.BackendName = "TopFixed" Then
+                    Operation = DoubleHungOperations.TopFixed
+                ElseIf TargetQuestion.CurrentAnswer.BackendName = "BottomFixed" Then
+                    Operation = DoubleHungOperations.BottomFixed
                 Else
                     Operation = DoubleHungOperations.Operating
                 End If
@@ -108,8 +111,7 @@ Public Class DoubleHungParametric : Inherits AHungParametric
 
         Select Case PropertyName
             Case "Operation"
-                ' Compares backend name to enum name, so TopFixed or BottomFixed against an
-                ' "Operating" answer always reports that a sync is needed.
+                ' Compares backend name to enum name: a sync is needed whenever they differ.
                 If TargetQuestion.CurrentAnswer.BackendName <> Operation.ToString Then Return True
         End Select
 
