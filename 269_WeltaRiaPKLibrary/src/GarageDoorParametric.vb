@@ -34,7 +34,7 @@ Public Class GarageDoorParametric
                 ' Going from zero to a positive count builds a new list. For example, a value of 4
                 ' runs i from 0 to 3 and creates 4 sections.
                 Sections = New System.Collections.Generic.List(Of GarageDoorSectionParametric)
-                For i As Integer = 0 To CInt((value - 1))
+                For i As Integer = 0 To CInt(value) - 1
                     Dim oGDP As New GarageDoorSectionParametric
                     Sections.Add(oGDP)
                     SetSubUnitAttributes(oGDP, i)
@@ -43,7 +43,7 @@ Public Class GarageDoorParametric
             ElseIf value <> m_sngNumberOfSections Then
                 If Sections.Count < value Then
                     'If we are adding a section
-                    For i As Integer = Sections.Count To CInt((value - 1))
+                    For i As Integer = Sections.Count To CInt(value) - 1
                         Dim oGDP As New GarageDoorSectionParametric
                         Sections.Add(oGDP)
                         SetSubUnitAttributes(oGDP, i)
@@ -54,7 +54,7 @@ Public Class GarageDoorParametric
                     Dim iCount As Integer = CInt(value)
                     ' Removal always takes the item at index value, because later items shift
                     ' down. For example, going from 5 to 3 removes index 3 twice.
-                    Do While Sections.Count <> value
+                    Do While Sections.Count > iCount
                         Dim oGDP As GarageDoorSectionParametric = Sections.Item(iCount)
                         Sections.Remove(oGDP)
                         OnSubParametricRemoved(oGDP)
