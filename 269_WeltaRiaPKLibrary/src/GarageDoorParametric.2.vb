@@ -255,10 +255,14 @@ Public Class GarageDoorSectionParametric
         MyBase.CopyFromExisting(SourceObject)
         Dim SourceADP As GarageDoorSectionParametric = TryCast(SourceObject, GarageDoorSectionParametric)
         If SourceADP IsNot Nothing Then
-            ' The list reference is shared with the source. Panels is assigned before
-            ' NumberOfPanels so that the setter sizes against the source's list.
-            Me.Panels = SourceADP.Panels
+            ' The count is set first, so this section keeps its own list and panel objects.
+            ' Each panel then takes the settings of the source's panel at the same index.
             Me.NumberOfPanels = SourceADP.NumberOfPanels
+            If Me.Panels IsNot Nothing AndAlso SourceADP.Panels IsNot Nothing Then
+                For i As Integer = 0 To Math.Min(Me.Panels.Count, SourceADP.Panels.Count) - 1
+                    Me.Panels(i).CopyFromExisting(SourceADP.Panels(i))
+                Next
+            End If
         End If
 
     End Sub
