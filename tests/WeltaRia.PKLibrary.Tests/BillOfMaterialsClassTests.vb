@@ -433,4 +433,57 @@ Public Class BillOfMaterialsClassTests
         Assert.Equal("A1", cutParts.Instructions.Item("Unit Location ID")?.Value)
     End Sub
 
+    <Fact>
+    Public Sub APdlBarLongerThanItsStockLengthTakesTwoJoinedLengthsAPiece()
+        Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
+        Dim bar As New MultilevelBomPart("PDL", 1) With {.Description = "PDL Bar"}
+        bar.Instructions.Add(New MultilevelBomInstruction("Quantity", "2"))
+        ' The one stock length, 144", is shorter than the 200" cut.
+        Dim stock As New System.Data.DataTable
+        For Each column In {"Part Length", "Part Number", "Allocate Percentage"}
+            stock.Columns.Add(column)
+        Next
+        stock.Rows.Add("144", "PDL-144", DBNull.Value)
+
+        bill.GetType().GetMethod("GetNextLargestSizePartNumberFromDataTable", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill,
+            New Object() {bar, 200.0F, stock, ""})
+
+        Assert.Equal("PDL-144", bar.ID)
+        Assert.Equal(4.0, bar.Value, 3)
+    End Sub
+
+    ''' <summary>
+    ''' The work order description 268's bill writes on a unit's order node of that name and those
+    ''' instructions (name, value, ...), or Nothing when it writes none.
+    ''' </summary>
+    Private Shared Function WorkOrderDescriptionOf(ByVal node As String, ByVal ParamArray instructions As String()) As String
+        Using database As New LocalDatabase()
+            Dim unit As AWindow = NewUnit(database, "Double Hung", "Classic Series")
+            unit.MultiLevelBOM.Add(New MultilevelBom("Unit", 1))
+            Dim order As New MultilevelBom(node, 1)
+            For i As Integer = 0 To instructions.Length - 1 Step 2
+                order.Instructions.Add(New MultilevelBomInstruction(instructions(i), instructions(i + 1)))
+            Next
+            unit.ParentCommon.MultiLevelBOM.Add(order)
+            Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
+            bill.LibraryObject = unit.LibraryObject
+
+            bill.GetType().GetMethod("WorkOrderDescriptions", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill,
+                New Object() {unit.ParentCommon, unit.ParentCommon})
+
+            Dim description As MultilevelBomInstruction = order.Instructions.Item("Work Order Description")
+            Return If(description Is Nothing, Nothing, CStr(description.Value))
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub AWoodPartsWorkOrderDescriptionListsItsCategoryAfterOneSeparator()
+        Assert.Equal("Wood Part, Casing, Quantity: 2", WorkOrderDescriptionOf("Common Instructions", "Work Order Type", "Wood Part", "Part Category", "Casing", "Quantity", "2"))
+    End Sub
+
+    <Fact>
+    Public Sub AParentWindowAssemblyNodeWithNoWorkOrderTypeGetsNoWorkOrderDescription()
+        Assert.Null(WorkOrderDescriptionOf("Parent Window Assembly Instructions"))
+    End Sub
+
 End Class

@@ -83,4 +83,18 @@ Public Class DrawingTests
         Assert.Equal(40.0, New GeneralShapeParametric(windowset, True).Width)
     End Sub
 
+    <Fact>
+    Public Sub ADoubleHungWithItsTopSashFixedLoadsBackTheTopFixedAnswerItWrites()
+        Dim unit As New Window
+        DirectCast(unit, AWindow).Dimensions = New DimensionList
+        unit.QuestionGroups.Add(New QuestionGroup With {.BackendName = "Unit", .Name = "Unit"})
+        unit.QuestionGroups("Unit").Questions.Add(BillOfMaterialsClassTests.Answered("Operation / Venting", "TopFixed"))
+        Dim sashes As New DoubleHungParametric With {.AssignedWindow = unit}
+
+        sashes.SyncFromAssigned()
+
+        Assert.Equal(DoubleHungParametric.DoubleHungOperations.TopFixed, sashes.Operation)
+        Assert.False(sashes.IsSyncRequiredForQuestions())
+    End Sub
+
 End Class
