@@ -25,7 +25,7 @@ Partial Public Class NonCS_Description
                                                                 TABLE_ACTION_HEADER_CHARACTERS & "," & _
                                                                 TABLE_ACTION_COMBINE_DUPLICATE_SEGMENTS & "," & _
                                                                 TABLE_ACTION_SHOW_PREFIX_ON_SINGLE_SEGMENT & "," & _
-                                                                TABLE_ACTION_LINE_FEEDS_BETWEEN_SEGMENTS & ", " & _
+                                                                TABLE_ACTION_LINE_FEEDS_BETWEEN_SEGMENTS & "," & _
                                                                 TABLE_ACTION_SEGMENT_PREFIX & "," & _
                                                                 TABLE_ACTION_TOKEN_REPLACEMENT & "," & _
                                                                 TABLE_ACTION_DELIMITER & "," & _
