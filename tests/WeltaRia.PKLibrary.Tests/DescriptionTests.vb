@@ -154,4 +154,35 @@ Public Class DescriptionTests
         Assert.Equal("", kept.AnswerText)
     End Sub
 
+    <Fact>
+    Public Sub AWindowsetWithNeitherDimensionsNorLayoutQuestionsStillListsItsUnitsDimensions()
+        Dim description As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "230", "Description", 0)
+        Dim unit As New Window
+        DirectCast(unit, AWindow).Dimensions = New DimensionList
+        DirectCast(unit, AWindow).Dimensions.Add(New Dimension With {.DisplayName = "Width", .Visible = True, .QuestionType = QuestionTypes.TYPE_NUMERIC, .Value = 30})
+        Dim windowset As New Windowset With {.Name = "Double Hung"}
+        windowset.Windows.Add(unit)
+        Dim common As New VSACommon
+        common.Windows.Add(unit)
+
+        Dim groups As IEnumerable(Of Object) = description.BuildWindowsetDescList(windowset, 1, 0, common)
+
+        ' The unit's group has no windowset group to link to.
+        Dim dimensions As Object = groups.Single()
+        Assert.Equal("Width: 30", dimensions.Description)
+        Assert.Null(dimensions.AssociatedDescGroup)
+    End Sub
+
+    <Fact>
+    Public Sub AUnitRatedWithoutACPDNumberShowsItsCPDAsNotSet()
+        Dim unit As AWindow = New Window
+        unit.PerformanceRatingValues = New PerformanceRatingValueList
+
+        ' 266's Description passes the CPD on unchanged; the data access reads it as empty where the database holds none.
+        Call New WeltaRia.PKLibrary.NonCS_Description().UpdateWindowPerformanceRatingNFRCValues(unit, 0.3F, 0.25F, 50.0F, 0.5F, 0.1F, "")
+
+        Assert.False(unit.PerformanceRatingValues("U-Value").NotSet)
+        Assert.True(unit.PerformanceRatingValues("CPD").NotSet)
+    End Sub
+
 End Class
