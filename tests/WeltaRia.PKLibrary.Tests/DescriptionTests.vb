@@ -185,4 +185,49 @@ Public Class DescriptionTests
         Assert.True(unit.PerformanceRatingValues("CPD").NotSet)
     End Sub
 
+    ' The description's formatting steps (270's NonCS_Description), as ModifyDescriptions runs them on a description's tables.
+    Private Shared Function Row(ByVal attr1 As String, ByVal attr2 As String, ByVal attr3 As String, ByVal value As String) As WeltaRia.PKLibrary.PKDataAccess.AttributeRecord
+        Return New WeltaRia.PKLibrary.PKDataAccess.AttributeRecord(New FullAttributeRecord(1, attr1, attr2, attr3, value))
+    End Function
+
+    <Fact>
+    Public Sub AnAnswerNameRowWithoutAValueIDRenamesEveryAnswerOfItsQuestion()
+        Dim description As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "230", "Description", 0)
+        Dim standard As New WeltaRia.PKLibrary.NonCS_Description.Description("Standard")
+        standard.AddItem("Unit", "Unit", Nothing, "A", WeltaRia.PKLibrary.NonCS_Description.SegmentKeyType.Text, 1, "Color", "White", "Color", "White", True,
+                         WeltaRia.PKLibrary.NonCS_Description.ItemDisplayType.ValueOnly, Nothing, WeltaRia.PKLibrary.NonCS_Description.ItemType.Question)
+        standard.ItemTable.Add(Row("Unit", "QUESTIONANSWERNAME", "Color", "Snow White"))
+        Dim descriptions As New WeltaRia.PKLibrary.NonCS_Description.DescriptionList
+        descriptions.Add(standard)
+
+        GetType(WeltaRia.PKLibrary.NonCS_Description).GetMethod("ModifyDescriptions", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(description, New Object() {descriptions, Nothing})
+
+        Assert.Equal("Snow White", standard.Sections.GetSectionByName("Unit").Segments.GetItemsByName("Color").Single().ValueDisplay)
+    End Sub
+
+    <Fact>
+    Public Sub APartialDescriptionsNewLineRowWithoutAnOrderIsSkippedAndTheNextRowsApply()
+        Dim description As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "230", "Description", 0)
+        Dim brief As New WeltaRia.PKLibrary.NonCS_Description.Description("Brief")
+        brief.OverallTable.Add(Row("Product", "NEWLINE", "", ""))
+        brief.OverallTable.Add(Row("DELIMITER", "", "", "/"))
+
+        GetType(WeltaRia.PKLibrary.NonCS_Description).GetMethod("ApplyFormattingForPartialDescription", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(description, New Object() {brief})
+
+        Assert.Equal("/", brief.SectionDelimeter)
+    End Sub
+
+    <Fact>
+    Public Sub AWrappedLineCountsTheOptionThatStartsIt()
+        Dim groups As New WeltaRia.PKLibrary.NonCS_Description.DescriptionGroupList With {.DescriptionLength = 10, .IndentCharLength = 0}
+        Dim unit As New WeltaRia.PKLibrary.NonCS_Description.DescriptionGroup("1", "Unit", 1, "Options", ",") With {.Teir = 1}
+        unit.AddToDesc("AAAAAA")
+        unit.AddToDesc("BBBBBB")
+        unit.AddToDesc("CCCCCC")
+        groups.Add(unit)
+
+        ' Each option that would take its line past ten characters starts a new line.
+        Assert.Equal(String.Join(vbNewLine, "Unit #1", "Options", "AAAAAA", "BBBBBB", "CCCCCC"), groups.Description)
+    End Sub
+
 End Class
