@@ -115,7 +115,7 @@ Partial Public Class BillOfMaterials
             ElseIf (oPart.Description.Contains("PDL")) Then
                 ' Counts whole cuts per stick and allocates quantity over them. For example,
                 ' 144/40 gives 3 cuts, so qty 2 gives 2/3 = 0.667, which becomes 0.7.
-                Dim numberOfCuts As Single = CSng(System.Math.Floor(partLength / cutLength))
+                Dim numberOfCuts As Single = CSng(System.Math.Max(1, System.Math.Floor(partLength / cutLength)))
 
                 AllocationPercentage = Round(qty / numberOfCuts, 0.1, GeneralMath.RoundDirection.Up)
 
