@@ -10,13 +10,6 @@ Partial Public Class PKDataAccess
         Public Property Attr3 As String
         Public Property AttrValue As String
 
-        ''' <summary>The row's first key, as the description tables name it.</summary>
-        Public ReadOnly Property AttrName As String
-            Get
-                Return Attr1
-            End Get
-        End Property
-
         Public Sub New(ByVal Source As WeltaRia.FullAttributeRecord)
             GroupID = Source.GroupID
             Attr1 = Source.Attr1
