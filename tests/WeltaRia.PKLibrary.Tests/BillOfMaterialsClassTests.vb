@@ -486,4 +486,51 @@ Public Class BillOfMaterialsClassTests
         Assert.Null(WorkOrderDescriptionOf("Parent Window Assembly Instructions"))
     End Sub
 
+    <Fact>
+    Public Sub AFramesAssembliesMoveToTheFirstWindowItListsNotToAnotherWhoseIndicatorIsAPrefixOfIt()
+        Using database As New LocalDatabase()
+            Dim unit10 As AWindow = UnitOfType(database, "Complete Unit")
+            unit10.VisualIndicator = "10"
+            unit10.MultiLevelBOM.Add(New MultilevelBom("Unit", 1))
+            ' Unit 1 is in the same order but not in the frame.
+            Dim unit1 As AWindow = UnitOfType(database, "Complete Unit")
+            unit1.VisualIndicator = "1"
+            Dim common As VSACommon = DirectCast(unit10.ParentCommon, VSACommon)
+            common.Windows.Add(unit1)
+            Dim frame As New MultilevelBom("Frame", 1)
+            frame.Instructions.Add(New MultilevelBomInstruction("Windows In Current Frame Summary", "10"))
+            common.MultiLevelBOM.Add(frame)
+            Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
+
+            ' As the bill moves a two-sash frame's assemblies to its unit.
+            bill.GetType().GetMethod("MoveFrameAssembliesToWrapping_2Sash1Frame2", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill, New Object() {common})
+
+            Assert.NotNull(unit10.MultiLevelBOM("Frame"))
+            Assert.Null(unit1.MultiLevelBOM("Frame"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASplicedCutstockPartsPiecesLessTheirOverlapsStillCoverItsLength()
+        ' 250" of alder cutstock (120" at most a piece) for a 247" finished part: 3" overlap a joint.
+        Dim cutstock As New MultilevelBom("Cutstock", 1)
+        Dim part As New MultilevelBomPart("MakeToOrderCutstock", 1) With {.Description = "Cutstock"}
+        part.Instructions.Add(New MultilevelBomInstruction("Cut Length", "250"))
+        part.Instructions.Add(New MultilevelBomInstruction("Cutstock Species", "Alder"))
+        cutstock.Parts.Add(part)
+        Dim finished As New MultilevelBomPart("1234", 1) With {.Description = "Jamb"}
+        finished.Instructions.Add(New MultilevelBomInstruction("Cut Length", "247"))
+        Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
+
+        ' As the cutstock step splits each part too long for one board (no unit is read on the way).
+        bill.GetType().GetMethod("SpliceCutstockParts", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill,
+            New Object() {Nothing, Nothing, cutstock, finished, True})
+
+        ' Three pieces of (250 + 2 joints x 3) / 3 = 85 1/3, rounded up: 3 x 86 - 2 x 3 = 252 covers 250.
+        Assert.Equal(3, cutstock.Parts.Count)
+        For Each piece As MultilevelBomPart In cutstock.Parts
+            Assert.Equal("86", piece.Instructions.Item("Cut Length").Value)
+        Next
+    End Sub
+
 End Class
