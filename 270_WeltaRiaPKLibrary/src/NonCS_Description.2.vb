@@ -72,13 +72,6 @@ Partial Public Class NonCS_Description
         QuestionSubSectionMaxDepthSetting = "9"
         IncludeCategorySetting = "-1"
 
-        If Source.SourceType = DescriptionSourceType.Windowgroup Then
-            MainDescriptionSectionMaxDepthSetting = "7"
-            AnswerSubSectionMaxDepthSetting = "8"
-            QuestionSubSectionMaxDepthSetting = "9"
-            IncludeCategorySetting = "-1"
-        End If
-
         'Issue 198
         Dim StandardDescription As Description
 
