@@ -50,6 +50,12 @@ Public Class BillOfMaterialsClassTests
         Return NewUnit(database, "Double Hung", "Classic Series", "Unit Type", unitType)
     End Function
 
+    ''' <summary>Runs one of 268's bill of materials' own steps, as the bill runs it on its parts and assemblies.</summary>
+    Private Shared Sub RunBillStep(ByVal name As String, ByVal ParamArray args As Object())
+        Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
+        bill.GetType().GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill, args)
+    End Sub
+
     <Fact>
     Public Sub ASashOnlyOrdersFrameAssemblyIsMarkedAsNotIncluded()
         Using database As New LocalDatabase()
@@ -309,9 +315,8 @@ Public Class BillOfMaterialsClassTests
             Dim bill As New MultilevelBom("Unit", 1)
             bill.Add(frame)
             unit.MultiLevelBOM.Add(bill)
-            Dim bom As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
 
-            bom.GetType().GetMethod("CreateExtraHeadJambPart", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bom, New Object() {unit.ParentCommon})
+            RunBillStep("CreateExtraHeadJambPart", unit.ParentCommon)
 
             Dim length = Function(description As String) CStr(frame.Parts.Cast(Of MultilevelBomPart).Single(Function(p) p.Description = description).Instructions.Item("Cut Length").Value)
             Assert.Equal("60", length("Frame Head Temp"))
@@ -349,7 +354,6 @@ Public Class BillOfMaterialsClassTests
 
     <Fact>
     Public Sub AFinishedPineOverOakStileKeepsItsSplitEdgebandTemplateListedBeforeThePlainStile()
-        Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
         Dim stile As New MultilevelBomPart("Stile", 1) With {.Description = "Left Stile"}
         For Each instruction In {New MultilevelBomInstruction("Exterior Species", "Pine"), New MultilevelBomInstruction("Exterior Finish", "Primed"), New MultilevelBomInstruction("Interior Species", "Oak")}
             stile.Instructions.Add(instruction)
@@ -359,7 +363,7 @@ Public Class BillOfMaterialsClassTests
         templates.Rows.Add("Stile Split Edgeband")
         templates.Rows.Add("Stile")
 
-        bill.GetType().GetMethod("FinishedPartTemplate_GetPartType", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill, New Object() {Nothing, Nothing, stile, templates})
+        RunBillStep("FinishedPartTemplate_GetPartType", Nothing, Nothing, stile, templates)
 
         Assert.Equal("Stile Split Edgeband", CStr(Assert.Single(templates.Rows)("Part Type")))
     End Sub
@@ -368,7 +372,6 @@ Public Class BillOfMaterialsClassTests
     Public Sub AStockedGPartKeepsTheNRowOfALengthThatHasNoGRowButAnFRow()
         Using database As New LocalDatabase()
             Dim unit As AWindow = UnitOfType(database, "Complete Unit")
-            Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
             Dim rail As New MultilevelBomPart("Rail", 1) With {.Description = "Top Rail"}
             For Each instruction In {New MultilevelBomInstruction("Template Name", "1609 Rail (G)"), New MultilevelBomInstruction("Part Type", "Rail")}
                 rail.Instructions.Add(instruction)
@@ -379,17 +382,11 @@ Public Class BillOfMaterialsClassTests
             stocked.Rows.Add("(F)", "96")
             stocked.Rows.Add("(N)", "96")
 
-            bill.GetType().GetMethod("GetStockedFinishedParts_CheckManufacturingProcess", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill, New Object() {unit.ParentCommon, unit, rail, stocked})
+            RunBillStep("GetStockedFinishedParts_CheckManufacturingProcess", unit.ParentCommon, unit, rail, stocked)
 
             ' The N row stands in for the G part that no 96" row gives.
             Assert.Equal("(N)", CStr(Assert.Single(stocked.Rows)("Manufacturing Process")))
         End Using
-    End Sub
-
-    ''' <summary>Runs one of 268's bill of materials' own steps, as the bill runs it on its parts and assemblies.</summary>
-    Private Shared Sub RunBillStep(ByVal name As String, ByVal ParamArray args As Object())
-        Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
-        bill.GetType().GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill, args)
     End Sub
 
     <Fact>
@@ -435,7 +432,6 @@ Public Class BillOfMaterialsClassTests
 
     <Fact>
     Public Sub APdlBarLongerThanItsStockLengthTakesTwoJoinedLengthsAPiece()
-        Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
         Dim bar As New MultilevelBomPart("PDL", 1) With {.Description = "PDL Bar"}
         bar.Instructions.Add(New MultilevelBomInstruction("Quantity", "2"))
         ' The one stock length, 144", is shorter than the 200" cut.
@@ -445,8 +441,7 @@ Public Class BillOfMaterialsClassTests
         Next
         stock.Rows.Add("144", "PDL-144", DBNull.Value)
 
-        bill.GetType().GetMethod("GetNextLargestSizePartNumberFromDataTable", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill,
-            New Object() {bar, 200.0F, stock, ""})
+        RunBillStep("GetNextLargestSizePartNumberFromDataTable", bar, 200.0F, stock, "")
 
         Assert.Equal("PDL-144", bar.ID)
         Assert.Equal(4.0, bar.Value, 3)
@@ -500,10 +495,9 @@ Public Class BillOfMaterialsClassTests
             Dim frame As New MultilevelBom("Frame", 1)
             frame.Instructions.Add(New MultilevelBomInstruction("Windows In Current Frame Summary", "10"))
             common.MultiLevelBOM.Add(frame)
-            Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
 
             ' As the bill moves a two-sash frame's assemblies to its unit.
-            bill.GetType().GetMethod("MoveFrameAssembliesToWrapping_2Sash1Frame2", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill, New Object() {common})
+            RunBillStep("MoveFrameAssembliesToWrapping_2Sash1Frame2", common)
 
             Assert.NotNull(unit10.MultiLevelBOM("Frame"))
             Assert.Null(unit1.MultiLevelBOM("Frame"))
@@ -520,11 +514,9 @@ Public Class BillOfMaterialsClassTests
         cutstock.Parts.Add(part)
         Dim finished As New MultilevelBomPart("1234", 1) With {.Description = "Jamb"}
         finished.Instructions.Add(New MultilevelBomInstruction("Cut Length", "247"))
-        Dim bill As Object = ClassFactoryTests.NewFactory().GetObject("pklibrary", "240", "BillOfMaterials", 0)
 
         ' As the cutstock step splits each part too long for one board (no unit is read on the way).
-        bill.GetType().GetMethod("SpliceCutstockParts", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bill,
-            New Object() {Nothing, Nothing, cutstock, finished, True})
+        RunBillStep("SpliceCutstockParts", Nothing, Nothing, cutstock, finished, True)
 
         ' Three pieces of (250 + 2 joints x 3) / 3 = 85 1/3, rounded up: 3 x 86 - 2 x 3 = 252 covers 250.
         Assert.Equal(3, cutstock.Parts.Count)
