@@ -1,6 +1,7 @@
 using System;
 using System.Data;
 using System.IO;
+using System.Text.RegularExpressions;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia;
 using WeltaRia.WebCommon;
@@ -22,8 +23,8 @@ namespace TormeVex.Brands
         /// <param name="eBrandStatus"></param>
         public static BrandList GetBrands(string sBrandsConnectionString, bool bRemote, BrandStatus eBrandStatus, DBSchemaVersions? SchemaVersion, bool TopLevelOnly, string dbPassword)
         {
-            // Starts as an empty list so every failure path below still returns a list, never
-            // null; callers cannot tell a failed load from a catalog with no brands.
+            // Starts as an empty list so a missing local file still returns a list, never
+            // null; load errors are passed on to the caller.
             BrandList lBrands = new BrandList();
 
             System.Data.SqlClient.SqlConnection oBrandsConn = null;
@@ -59,8 +60,7 @@ namespace TormeVex.Brands
                     }
                     else
                     {
-                        // This throw is caught by the empty catch below, so an unknown extension
-                        // also ends as an empty list.
+                        // This throw is passed on to the caller by the catch below.
                         throw new Exception("Unable to determine local database type for " + sBrandsConnectionString);
                     }
 
@@ -76,7 +76,7 @@ namespace TormeVex.Brands
             }
             catch
             {
-                //Do nothing
+                throw;
             }
             finally
             {
@@ -113,8 +113,8 @@ namespace TormeVex.Brands
         /// <param name="eBrandStatus"></param>
         public static BrandList GetBrands(System.Data.SqlClient.SqlConnection oBrandsConn, BrandStatus eBrandStatus, DBSchemaVersions? SchemaVersion, bool TopLevelOnly)
         {
-            // Any error during the query or read is swallowed, so the rows read before the failure
-            // are returned as a partial list.
+            // Any error during the query or read is passed on to the caller, so a partial list is
+            // not returned.
             BrandList lBrands = new BrandList();
 
             try
@@ -290,6 +290,7 @@ namespace TormeVex.Brands
             }
             catch
             {
+                throw;
             }
 
             return lBrands;
@@ -306,6 +307,7 @@ namespace TormeVex.Brands
             // This overload always uses plain SQL, since a generic IDbConnection such as OLE DB or
             // SQLite has no stored procedure.
             BrandList lBrands = new BrandList();
+            bool bReading = false;
 
             try
             {
@@ -326,6 +328,7 @@ namespace TormeVex.Brands
 
                     using (IDataReader oRdr = SelectCmd.ExecuteReader())
                     {
+                        bReading = true;
                         //Set some list status variables
                         bool populateDefinesNom = false;
                         int x = -1;
@@ -438,6 +441,11 @@ namespace TormeVex.Brands
             }
             catch
             {
+                // A local database whose brands query cannot run, such as a PK database with no
+                // BRANDS table, has no brands; an error while reading the rows is passed on, so a
+                // partial list is not returned.
+                if (bReading)
+                    throw;
             }
 
             return lBrands;
@@ -570,8 +578,7 @@ namespace TormeVex.Brands
                         {
                             if (!oRdr.IsDBNull(0))
                             {
-                                // GetInt32 needs the column to be a SQL int; any other type throws
-                                // and the result stays -1.
+                                // GetInt32 needs the column to be a SQL int; any other type throws.
                                 iBrandPKVersion = oRdr.GetInt32(0);
                             }
                         }
@@ -580,6 +587,7 @@ namespace TormeVex.Brands
             }
             catch
             {
+                throw;
             }
 
             return iBrandPKVersion;
@@ -705,7 +713,7 @@ namespace TormeVex.Brands
                             oNewBrand.IsHotFix = true;
                             oNewBrand.IsHotFixMainDB = oNewBrand.BrandID.Equals(0) ? true : false;
                             // Int32.Parse throws on a bad PKVersion; that aborts the whole loop
-                            // and keeps only the rows already added.
+                            // and the error reaches the caller.
                             oNewBrand.PKVersion = Int32.Parse(oRdr["PKVersion"].ToString());
 
                             //Get the rest of the properties from the main brand db.
@@ -745,6 +753,7 @@ namespace TormeVex.Brands
             }
             catch
             {
+                throw;
             }
 
             //Now, we have to set a unique BrandID to each Hotfix brand.
@@ -755,9 +764,8 @@ namespace TormeVex.Brands
 
         public static string GetSqlConnectionFromParadigmConnection(string ConnectionString, string ReplacementDBName)
         {
-            // Replace swaps every occurrence of the old database name, including any that appear
-            // inside other fields of the string.
-            string sqlConnectionString = ConnectionString.Replace(SQLHelper.GetConnectionStringField(ConnectionString, "database"), ReplacementDBName);
+            // Only the value of the database field is swapped; other fields are left as they are.
+            string sqlConnectionString = Regex.Replace(ConnectionString, @"(?i)((?:^|;)\s*(?:database|initial\s+catalog)\s*=\s*)" + Regex.Escape(SQLHelper.GetConnectionStringField(ConnectionString, "database")) + @"(?=\s*(?:;|$))", m => m.Groups[1].Value + ReplacementDBName);
             return sqlConnectionString;
         }
 
