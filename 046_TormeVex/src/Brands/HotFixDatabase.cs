@@ -37,7 +37,7 @@ namespace TormeVex.Brands
                 {
                     HotFixDatabase hfDB = new HotFixDatabase();
                     // ID and DatabaseName are cast directly, so a NULL or wrong-typed value
-                    // throws. The empty catch then ends loading and keeps the rows added so far.
+                    // throws. The catch then clears the rows added so far and rethrows.
                     hfDB.ID = (int)odr["ID"];
                     hfDB.DatabaseName = (string)odr["DatabaseName"];
 
@@ -55,7 +55,11 @@ namespace TormeVex.Brands
                     this.Add(hfDB);
                 }
             }
-            catch { }
+            catch
+            {
+                this.Clear();
+                throw;
+            }
             finally 
             {
                 // The reader is closed before the connection, and this runs on both the success
