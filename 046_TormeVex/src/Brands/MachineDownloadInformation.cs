@@ -19,6 +19,11 @@ namespace TormeVex.Brands
 
         #region Constructors
 
+        public MachineDownloadInformation()
+        {
+            BrandsToDownloads = new Dictionary<int, AutoloaderDownloadInformationList>();
+        }
+
         #endregion
 
         #region Methods
