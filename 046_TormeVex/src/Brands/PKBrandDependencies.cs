@@ -31,6 +31,7 @@ namespace TormeVex.Brands
         public PKBrandDependencies(PKBrandDependencies Copied)
         {
             PKVersion = Copied.PKVersion;
+            PKVersionID = Copied.PKVersionID;
             Brands = new List<int>();
 
             foreach (int BrandID in Copied.Brands)
