@@ -65,39 +65,63 @@ namespace TormeVex.Email
             // here, before the try blocks below, so it reaches the caller as an exception rather
             // than a false result.
             var attachments = new List<Attachment>();
-            if (Attachments != null)
+            try
             {
-                foreach (string item in Attachments)
-                    attachments.Add(new Attachment(item));
+                if (Attachments != null)
+                {
+                    foreach (string item in Attachments)
+                        attachments.Add(new Attachment(item));
+                }
+                // The ArrayList goes in the ccList slot, not the single cc string; a port of -1 leaves
+                // the client on its default port.
+                return EmailMessage(false, EmailServer, Message, Subject, To, From, null, cc, null, attachments, priority, Username, Password, ref EmailErrorMessage, UseSsl, -1);
             }
-            // The ArrayList goes in the ccList slot, not the single cc string; a port of -1 leaves
-            // the client on its default port.
-            return EmailMessage(false, EmailServer, Message, Subject, To, From, null, cc, null, attachments, priority, Username, Password, ref EmailErrorMessage, UseSsl, -1);
+            finally
+            {
+                foreach (Attachment item in attachments)
+                    item.Dispose();
+            }
         }
 
         public static bool EmailMessage(string EmailServer, string Message, string Subject, string To, string From, string cc, ArrayList Attachments,
                                         MailPriority priority, ref string EmailErrorMessage)
         {
             var attachments = new List<Attachment>();
-            if (Attachments != null)
+            try
             {
-                foreach (string item in Attachments)
-                    attachments.Add(new Attachment(item));
+                if (Attachments != null)
+                {
+                    foreach (string item in Attachments)
+                        attachments.Add(new Attachment(item));
+                }
+                return EmailMessage(false, EmailServer, Message, Subject, To, From, cc, null, null, attachments, priority, null, null, ref EmailErrorMessage, false, -1);
             }
-            return EmailMessage(false, EmailServer, Message, Subject, To, From, cc, null, null, attachments, priority, null, null, ref EmailErrorMessage, false, -1);
+            finally
+            {
+                foreach (Attachment item in attachments)
+                    item.Dispose();
+            }
         }
 
         public static bool EmailMessage(string EmailServer, string Message, string Subject, string To, string From, string cc, ArrayList Attachments, MailPriority priority, string AuthUserName, string AuthPassword)
         {
             List<Attachment> _attachments = new List<Attachment>();
-            if (Attachments != null)
+            try
             {
-                foreach (string item in Attachments)
-                    _attachments.Add(new Attachment(item));
+                if (Attachments != null)
+                {
+                    foreach (string item in Attachments)
+                        _attachments.Add(new Attachment(item));
+                }
+                // Reaches the public HTML overload with IsHTML false, so no alternate view is built
+                // and any error text is discarded.
+                return EmailMessage(false, EmailServer, Message, Subject, To, From, cc, null, _attachments, priority, AuthUserName, AuthPassword);
             }
-            // Reaches the public HTML overload with IsHTML false, so no alternate view is built
-            // and any error text is discarded.
-            return EmailMessage(false, EmailServer, Message, Subject, To, From, cc, null, _attachments, priority, AuthUserName, AuthPassword);
+            finally
+            {
+                foreach (Attachment item in _attachments)
+                    item.Dispose();
+            }
         }
 
         public static bool EmailMessage(bool IsHTML, string EmailServer, string Message, string Subject, string To, string From, string cc, List<LinkedResource> LinkedResources, List<Attachment> Attachments, MailPriority priority, string AuthUserName, string AuthPassword)
@@ -174,13 +198,21 @@ namespace TormeVex.Email
             ref string EmailErrorMessage, string Username, string Password, bool UseSsl, int PortNumber)
         {
             List<Attachment> _attachments = new List<Attachment>();
-            if (Attachments != null)
+            try
             {
-                foreach (string item in Attachments)
-                    _attachments.Add(new Attachment(item));
+                if (Attachments != null)
+                {
+                    foreach (string item in Attachments)
+                        _attachments.Add(new Attachment(item));
+                }
+                // PortNumber is passed through; only values above zero change the client port.
+                return EmailMessage(false, EmailServer, Message, Subject, To, From, null, cc, null, _attachments, priority, Username, Password, ref EmailErrorMessage,UseSsl, PortNumber);
             }
-            // PortNumber is passed through; only values above zero change the client port.
-            return EmailMessage(false, EmailServer, Message, Subject, To, From, null, cc, null, _attachments, priority, Username, Password, ref EmailErrorMessage,UseSsl, PortNumber);
+            finally
+            {
+                foreach (Attachment item in _attachments)
+                    item.Dispose();
+            }
         }
         #endregion
         #region Private Methods
