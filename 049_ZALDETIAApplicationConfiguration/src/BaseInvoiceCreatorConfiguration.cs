@@ -55,8 +55,8 @@ namespace ZALDETIA.ApplicationConfiguration
         {
 
             // Nodes without a value attribute, or with only whitespace in it, are skipped. Text
-            // and comment nodes have null Attributes, so reaching one here throws.
-            if (node.Attributes["value"] != null && node.Attributes["value"].Value.Trim().Length > 0)
+            // and comment nodes have null Attributes, so they are skipped as well.
+            if (node.Attributes != null && node.Attributes["value"] != null && node.Attributes["value"].Value.Trim().Length > 0)
             {
                 switch (node.Name)
                 {
