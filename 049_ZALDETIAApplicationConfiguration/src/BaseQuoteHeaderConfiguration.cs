@@ -173,8 +173,8 @@ namespace ZALDETIA.ApplicationConfiguration
         }
 
         /// <summary>
-        /// fieldId and maxlength carry over from one child to the next. A child missing Field or
-        /// MaxLength reuses the previous value, and a repeated field id then throws on Add. A
+        /// maxlength carries over from one child to the next. A child missing MaxLength reuses the
+        /// previous value, a child missing Field is skipped, and a repeated field id throws on Add. A
         /// non-numeric MaxLength throws, because nothing catches it here.
         /// </summary>
         private void GetShippingTabConfiguration(XmlNode node)
@@ -185,6 +185,7 @@ namespace ZALDETIA.ApplicationConfiguration
             int maxlength = 0;
             foreach (XmlNode curChildNode in node.ChildNodes)
             {
+                fieldId = "";
                 curNode = curChildNode.SelectSingleNode("Field");
                 if (curNode != null)
                 {
