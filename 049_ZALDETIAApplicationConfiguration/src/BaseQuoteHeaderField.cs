@@ -344,17 +344,18 @@ namespace ZALDETIA.ApplicationConfiguration
                             }
                             break;
                         case "DealerClientTypes":
-                            // An unknown or empty flag name is swallowed, and DealerClientTypes
-                            // keeps its earlier value, DealerClientTypeFlags.All by default.
+                            // An empty value is ignored, and DealerClientTypes keeps its earlier
+                            // value, DealerClientTypeFlags.All by default. An unknown flag name throws.
                             // Enum.Parse accepts comma-separated names for a flags enum, e.g. "A,
                             // B".
                             try
                             {
                                 this.DealerClientTypes = (DealerClientTypeFlags)Enum.Parse(typeof(DealerClientTypeFlags), fieldNode.InnerText);
                             }
-                            catch
+                            catch (Exception ex)
                             {
-
+                                if (!string.IsNullOrWhiteSpace(fieldNode.InnerText))
+                                    throw new Exception("Invalid DealerClientTypes value '" + fieldNode.InnerText + "' for the " + InternalName + " Base Quote Header field", ex);
                             }
                             break;
                         case "VisibleForQuoteTypes":
@@ -463,9 +464,10 @@ namespace ZALDETIA.ApplicationConfiguration
                             {
                                 this.DealerClientTypes = (DealerClientTypeFlags)Enum.Parse(typeof(DealerClientTypeFlags), fieldNode.InnerText);
                             }
-                            catch
+                            catch (Exception ex)
                             {
-
+                                if (!string.IsNullOrWhiteSpace(fieldNode.InnerText))
+                                    throw new Exception("Invalid DealerClientTypes value '" + fieldNode.InnerText + "' for the " + InternalName + " Base Quote Header field", ex);
                             }
                             break;
                         case "ControlType":
