@@ -75,12 +75,13 @@ namespace ZALDETIA.ApplicationConfiguration
             int intlengthLimit = 0;
             string strcaption = "";
             string strOriginalCaption = "";
-            // intlengthLimit and strcaption are declared outside the loop, so an entry without
-            // MaxLength or Caption inherits the previous entry's value; only the first such entry
-            // gets 0 or "".
+            // intlengthLimit and strcaption are reset for each entry, so an entry without
+            // MaxLength or Caption gets 0 or "".
             foreach (XmlNode Node in rootnode.ChildNodes)
             {
                 int intIndex = -1;
+                intlengthLimit = 0;
+                strcaption = "";
 
                 TempNode = Node.SelectSingleNode("ActualIndexValue");
                 if (TempNode != null)
