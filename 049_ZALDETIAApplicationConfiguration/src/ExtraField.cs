@@ -66,17 +66,16 @@ namespace ZALDETIA.ApplicationConfiguration
         /// <param name="node"></param>
         internal ExtraField(XmlNode node) : this()
         {
-            // Caption and Key take InnerXml, so any markup or entity text inside them is kept as
-            // written rather than decoded.
+            // Caption and Key take InnerText, so entity text inside them is decoded.
             foreach (XmlNode n in node.ChildNodes)
             {
                 switch (n.Name)
                 {
                     case "Caption":
-                        this.Caption = n.InnerXml;
+                        this.Caption = n.InnerText;
                         break;
                     case "Key":
-                        this.Key = n.InnerXml;
+                        this.Key = n.InnerText;
                         break;
                     case "MaxLength":
                         try
