@@ -345,6 +345,10 @@ namespace ZALDETIA.StockUnitDataAccess
                         cmd.Append(guidClient.ToString());
                         cmd.Append("'");
                     }
+                    if (!bAdded)
+                    {
+                        cmd.Append("NULL");
+                    }
                     cmd.Append(")");
                 }
 
@@ -369,11 +373,11 @@ namespace ZALDETIA.StockUnitDataAccess
                 SqlDataReader reader = new SqlCommand(cmd.ToString(), oConn).ExecuteReader();
                 while (reader.Read())
                 {
-                    // Convert.ToInt32 on BrandID here throws if the column is NULL, unlike the
-                    // null check used in GetStockUnitDescription.
+                    // A NULL BrandID is read as brand 0, matching the null check used in
+                    // GetStockUnitDescription.
                     StockUnitDescriptions.Add(new StockUnitDescription(Convert.ToInt32(reader["ID"]), reader["SKUNumber"].ToString())
                     {
-                        BrandID = Convert.ToInt32(reader["BrandID"]),
+                        BrandID = reader["BrandID"] == DBNull.Value ? 0 : Convert.ToInt32(reader["BrandID"]),
                         BrandName = HasBrands() && reader["DisplayName"] != DBNull.Value ? reader["DisplayName"].ToString() : string.Empty
                     }); 
                 }
@@ -698,6 +702,11 @@ namespace ZALDETIA.StockUnitDataAccess
 
                     //Units not hidden
                     sbQuery.Append(" AND (SU.HideInSKUConfigurator IS NULL OR SU.HideInSKUConfigurator = 0) ");
+
+                    if(searchOptions.UsePaging())
+                    {
+                        sbQuery.Append(" ORDER BY Row ");
+                    }
 
                     sbQuery.Append(") AS SUD ");
 
@@ -1422,6 +1431,7 @@ namespace ZALDETIA.StockUnitDataAccess
 
             if (!bFirst)
             {
+                ReleaseConnection(conn);
                 return;
             }
 
@@ -1976,6 +1986,10 @@ namespace ZALDETIA.StockUnitDataAccess
                 if (m_lsAllowedBrandIDs != null && m_lsAllowedBrandIDs.Count > 0)
                 {
                     cmdText1a.Append(" AND StockUnits.BrandID ").Append(SQLHelper.BuildInStatement(m_lsAllowedBrandIDs));
+                }
+                if (BrandIDs != null && BrandIDs.Length > 0)
+                {
+                    cmdText1a.Append(" AND StockUnits.BrandID ").Append(SQLHelper.BuildInStatement(BrandIDs.ToList()));
                 }
                 if (ClientID != Guid.Empty)
                 {
@@ -3378,10 +3392,17 @@ namespace ZALDETIA.StockUnitDataAccess
             newStockUnitId.Direction = ParameterDirection.Output;
             cmd.Parameters.Add(newStockUnitId);
 
-            // execute the stored procedure, setting the output parameter along the way
-            cmd.ExecuteNonQuery();
-            
-            NewSKUID = (int)cmd.Parameters[2].Value;
+            try
+            {
+                // execute the stored procedure, setting the output parameter along the way
+                cmd.ExecuteNonQuery();
+
+                NewSKUID = (int)cmd.Parameters[2].Value;
+            }
+            finally
+            {
+                ReleaseConnection(cmd.Connection);
+            }
 
             return NewSKUID;
         }
