@@ -276,10 +276,10 @@ namespace ZALDETIA.PartsConfigurator
                             break;
                         case "CustomerPricingMinValue":
                             // A failed TryParse stores 0 in the field, not the earlier value.
-                            float.TryParse(attribute.Value, out m_fCustomerPricingMinValue);
+                            float.TryParse(attribute.Value, System.Globalization.NumberStyles.Float | System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, out m_fCustomerPricingMinValue);
                             break;
                         case "CustomerPricingMaxValue":
-							float.TryParse(attribute.Value, out m_fCustomerPricingMaxValue);
+							float.TryParse(attribute.Value, System.Globalization.NumberStyles.Float | System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, out m_fCustomerPricingMaxValue);
 							break;
                         case "InvalidCustomerPriceMessage":
                             this.m_sInvalidCustomerPriceMessage = attribute.Value;
