@@ -53,9 +53,11 @@ namespace ZALDETIA.SchedulerNET.ReportDataProvider
 		{
 			XmlTextWriter writer = null;
 			// A null encoding makes XmlTextWriter write UTF-8 with no encoding attribute in the
-			// declaration. If an exception is thrown, the file handle is not released because
-			// there is no try/finally.
+			// declaration. The writer is closed in a finally block, so the file handle is released
+			// even if an exception is thrown.
 			writer = new XmlTextWriter( Path, null );
+			try
+			{
 			// Use indenting for readability.
 			writer.Formatting = Formatting.Indented;
 			// Write the root element.
@@ -191,8 +193,12 @@ namespace ZALDETIA.SchedulerNET.ReportDataProvider
 			writer.WriteEndElement();
 			// Ending flush.  Writes to file.
 			writer.Flush();
-			// This closes the writer.
-			writer.Close();
+			}
+			finally
+			{
+				// This closes the writer.
+				writer.Close();
+			}
 		}
 
 		/// <summary>
@@ -209,6 +215,8 @@ namespace ZALDETIA.SchedulerNET.ReportDataProvider
 			double percentnotshipped, amountdue;
 			XmlTextWriter writer = null;
 			writer = new XmlTextWriter( Path, null );
+			try
+			{
 			// Use indenting for readability.
 			writer.Formatting = Formatting.Indented;
 			// Write the root element.
@@ -242,9 +250,9 @@ namespace ZALDETIA.SchedulerNET.ReportDataProvider
 					WorkOrder o = orders[j];
 					// The fraction of units not yet shipped scales the dealer amount due. For
 					// example, with Quantity 4, QuantityShipped 1 and TotalDealerDue 200, the
-					// fraction is 0.75 and 150 is added. A Quantity of zero makes the division
-					// yield NaN or infinity rather than throw.
-					percentnotshipped = ( (double) o.Quantity - o.QuantityShipped ) / (double) o.Quantity;
+					// fraction is 0.75 and 150 is added. A Quantity of zero adds nothing to the
+					// total.
+					percentnotshipped = o.Quantity == 0 ? 0 : ( (double) o.Quantity - o.QuantityShipped ) / (double) o.Quantity;
 					TotalDue += (double) percentnotshipped * (double) o.TotalDealerDue;
 				}
 
@@ -350,7 +358,7 @@ namespace ZALDETIA.SchedulerNET.ReportDataProvider
 						writer.WriteStartElement( "AmountDue" );
 						// The same proportional formula as the TotalDue loop, so each order's
 						// AmountDue adds up to the customer's TotalDue.
-						percentnotshipped = ( (double) room.Quantity - room.QuantityShipped ) / (double) room.Quantity;
+						percentnotshipped = room.Quantity == 0 ? 0 : ( (double) room.Quantity - room.QuantityShipped ) / (double) room.Quantity;
 						amountdue = (double) percentnotshipped * (double) room.TotalDealerDue;
 						writer.WriteString( GeneralMath.FormatCurrencyValue( amountdue ) );
 						writer.WriteEndElement();
@@ -396,8 +404,12 @@ namespace ZALDETIA.SchedulerNET.ReportDataProvider
 			writer.WriteEndElement();
 			// Ending flush.  Writes to file.
 			writer.Flush();
-			// This closes the writer.
-			writer.Close();
+			}
+			finally
+			{
+				// This closes the writer.
+				writer.Close();
+			}
 
 			// Once the file is closed, each grouped list and the list of groups are emptied. The
 			// groups hold the same WorkOrder objects as temporders, and only the grouping lists
