@@ -212,9 +212,8 @@ namespace ReportingShared
 
         public static void SaveReportDataSourceToFileSystem(string xml, string reportName, string saveDirectory)
         {
-            // No milliseconds here, so two saves of the same report in one second overwrite each
-            // other.
-            string fileName = string.Format("{0}_{1}.xml", reportName, DateTime.Now.ToString("yyyy-MM-dd_hh-mm-ss-tt"));
+            // Milliseconds keep two saves of the same report in one second from sharing a name.
+            string fileName = string.Format("{0}_{1}.xml", reportName, DateTime.Now.ToString("yyyy-MM-dd_hh-mm-ss.fff-tt"));
             string path = Path.Combine(RemoveInvalidPathChars(saveDirectory), RemoveInvalidFileNameChars(fileName));
             using (StreamWriter writer = new StreamWriter(path))
             {
