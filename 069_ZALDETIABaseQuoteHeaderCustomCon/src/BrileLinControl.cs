@@ -538,6 +538,10 @@ namespace ZALDETIA.BaseQuoteHeaderCustomControl
                                 }
                             }
                         }
+
+                        // A line that does not match does not decide alone, so every line is rescanned.
+                        CheckJobSiteDeliveryVisibility(Guid.Empty);
+                        return;
                     }
 
                     // This is reached only when no branded line matched, so the panel is hidden.
