@@ -624,6 +624,7 @@ namespace WeltaRia.ClientApplication
                 {
                     // Set to null so the host is told a null quote closed when the load fails.
                     qt = null;
+                    foundqt = false;
                     if (m_oVendorHost != null)
                     {
                         m_oVendorHost.AddMessage(oSQO.LastErrorMessage);
@@ -632,6 +633,7 @@ namespace WeltaRia.ClientApplication
             }
             catch (Exception ex)
             {
+                foundqt = false;
                 if (m_oVendorHost != null)
                 {
                     m_oVendorHost.AddMessage(ex.Message + Environment.NewLine + ex.Source + Environment.NewLine + ex.StackTrace);
@@ -645,8 +647,8 @@ namespace WeltaRia.ClientApplication
                 if (m_oVendorHost != null)
                 {
                     m_oVendorHost.QuoteIsClosed(qt);
-                    AppObject.RunningRemoteVendorFunction = false;
                 }
+                AppObject.RunningRemoteVendorFunction = false;
             }
             return foundqt;
         }
