@@ -614,8 +614,11 @@ namespace WeltaRia.TouchQuote
             else
             {
                 var bmp = (BitmapSource)imgSingleImage.Source;
-                height = bmp.Height;
-                width = bmp.Width;
+                if (bmp != null)
+                {
+                    height = bmp.Height;
+                    width = bmp.Width;
+                }
             }
 
             double controlsHeight = 0;
@@ -793,7 +796,7 @@ namespace WeltaRia.TouchQuote
             svSingleImage.Visibility = Visibility.Visible;
 
             btnDelete.Visibility = _isReadOnly ? Visibility.Collapsed : Visibility.Visible;
-            btnCamera.Visibility = _isReadOnly ? Visibility.Collapsed : Visibility.Visible;
+            btnCamera.Visibility = _currentEditType != QuoteAttachmentType.Photos || _isReadOnly || _videoDeviceControls.Count == 0 ? Visibility.Collapsed : Visibility.Visible;
 
             UpdateControlSize();
         }
@@ -843,7 +846,9 @@ namespace WeltaRia.TouchQuote
 
             rtb.Render(v);
 
-            var encoder = new JpegBitmapEncoder();
+            // A drawing is stored under a .png name, so it is encoded as PNG; a photo drawn on
+            // keeps its .jpg name and is encoded as JPEG.
+            BitmapEncoder encoder = _currentEditType == QuoteAttachmentType.Drawings ? (BitmapEncoder)new PngBitmapEncoder() : new JpegBitmapEncoder();
             encoder.Frames.Add(BitmapFrame.Create(rtb));
 
             using (var stream = new MemoryStream())
@@ -856,9 +861,12 @@ namespace WeltaRia.TouchQuote
 
         private void btnUndoDrawing_Click(object sender, RoutedEventArgs e)
         {
-            // The undo button is visible only when at least one stroke exists, so there is always
-            // a stroke to remove.
-            inkSingleImage.Strokes.RemoveAt(inkSingleImage.Strokes.Count - 1);
+            // The undo button can stay visible after the strokes are cleared, so the count is
+            // checked before a stroke is removed.
+            if (inkSingleImage.Strokes.Count > 0)
+            {
+                inkSingleImage.Strokes.RemoveAt(inkSingleImage.Strokes.Count - 1);
+            }
             btnUndoDrawing.Visibility = inkSingleImage.Strokes.Count > 0 ? Visibility.Visible : Visibility.Collapsed;
             RedrawCurrentSmallImage();
         }
