@@ -2603,7 +2603,7 @@ namespace ZALDETIA.Controls.LineItemControl {
     private Border AddTextBlock(string text, int row, int column, int rowSpan, int columnSpan, LineItemDisplayColumns type, 
         LineItemDisplayPriceTypes priceType, bool createNewBorder, LineItemDisplayGridTypes gridType, WPFTextAlignment alignment, 
         bool removeLineFeeds, int gridRowNumber, AdditionalDisplayRows nonColumnStyleType) {
-      return AddTextBlock(text, row, column, rowSpan, columnSpan, type, priceType, createNewBorder, gridType, WPFTextAlignment.FromStyle,
+      return AddTextBlock(text, row, column, rowSpan, columnSpan, type, priceType, createNewBorder, gridType, alignment,
           removeLineFeeds, text, gridRowNumber, nonColumnStyleType);
     }
 
