@@ -884,7 +884,7 @@ namespace WeltaRia.GrillePattern
 			private void SetSpringlineBarSettings(ref JoineryInfo TempJI, Glass oGlass, AWindow window)
 			{
 
-				WindowTypes shape = oGlass.GlassShape;
+				WindowTypes shape = oGlass is object ? oGlass.GlassShape : window.Shape;
 				switch (shape)
 				{
 					case WindowTypes.SunburstPentagonOverlay:
