@@ -302,9 +302,15 @@ namespace TorraTo.LineItemContainerBottomModule
                     // alternate is created. It is then restored so the current quote keeps its own
                     // value.
                     oLineItemMasterBottomModule.SetField4Value("Created via suggestion: " + m_oCurrentSuggestion.Name, true); // Will track that this alternate was created via a suggestion and to which quote it came from.
-                    if (!oLineItemMasterBottomModule.CreateAlternateAnswer(m_oCurrentSuggestion))
-                        MessageBox.Show("Alternate quote was not created.");
-                    oLineItemMasterBottomModule.RestoreField4Value();
+                    try
+                    {
+                        if (!oLineItemMasterBottomModule.CreateAlternateAnswer(m_oCurrentSuggestion))
+                            MessageBox.Show("Alternate quote was not created.");
+                    }
+                    finally
+                    {
+                        oLineItemMasterBottomModule.RestoreField4Value();
+                    }
                 }
             }
             finally 
