@@ -88,7 +88,8 @@ namespace TorraTo.LineItemContainerBottomModule
             string sOriginalField4 = CurrentQuote.ExtraFields[3].ToString();
             // Index 3 is the fourth extra field. A separate copy is parsed so the saved original
             // is untouched by the edits below.
-            m_oOriginalField4BeforeSet = new AlvevioExtraField4Data(sOriginalField4);
+            if (m_oOriginalField4BeforeSet == null)
+              m_oOriginalField4BeforeSet = new AlvevioExtraField4Data(sOriginalField4);
 
             // Now let's update the field and set it.
             AlvevioExtraField4Data oField4 = new AlvevioExtraField4Data(sOriginalField4);
@@ -105,15 +106,15 @@ namespace TorraTo.LineItemContainerBottomModule
         public void RestoreField4Value()
         {
             // A null saved original means no set is pending, so a call without a prior set does
-            // nothing. If the field already equals the original, the saved copy is kept.
+            // nothing. The saved copy is dropped even when the field already equals the original.
             if ((m_oOriginalField4BeforeSet != null) && (CurrentQuote.ExtraFields[3].ToString() != m_oOriginalField4BeforeSet.ToString()))
             {
               // The quote is marked dirty so the caption bar shows the restored field as unsaved.
               CurrentQuote.ExtraFields[3] = m_oOriginalField4BeforeSet.ToString();
               // Propogate the changes so that the caption bar will show it is dirty -- the field has been set after the last save action.
               CurrentQuote.OnSetQuoteDirty(false, CurrentQuote);
-              m_oOriginalField4BeforeSet = null;
             }
+            m_oOriginalField4BeforeSet = null;
         }
 
         /// <summary>
