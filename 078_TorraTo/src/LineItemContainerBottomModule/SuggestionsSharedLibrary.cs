@@ -145,9 +145,8 @@ namespace TorraTo.LineItemContainerBottomModule
                                 }
                             }
                         }
-                        // The master is added whenever at least one line matched before
-                        // exclusions, so removing the avoided lines can still leave an entry with
-                        // an empty LineItemIDs list.
+                        // The master is added only when at least one line remains after the
+                        // avoided lines are removed.
                         if (lineIDsToChange.Count > 0)
                         {
                             if (lineIDsToAvoid.Count > 0)
@@ -164,11 +163,14 @@ namespace TorraTo.LineItemContainerBottomModule
                                 }
                             }
                             // add the remaining lines
-                            result.Add(new LineItemsForMaster()
+                            if (lineIDsToChange.Count > 0)
                             {
-                                LineItemMasterID = lim.LineItemMasterID,
-                                LineItemIDs = lineIDsToChange
-                            });
+                                result.Add(new LineItemsForMaster()
+                                {
+                                    LineItemMasterID = lim.LineItemMasterID,
+                                    LineItemIDs = lineIDsToChange
+                                });
+                            }
                         }
 
                     }
