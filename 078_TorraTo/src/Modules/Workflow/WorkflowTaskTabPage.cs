@@ -232,7 +232,8 @@ namespace TorraTo.Modules.Workflow
 
                 foreach (var col in sortedDict.Keys)
                 {
-                    iGridTasks.Cols[col].Order = sortedDict[col];
+                    if (iGridTasks.Cols.Cast<iGCol>().Any(c => c.Key == col))
+                        iGridTasks.Cols[col].Order = sortedDict[col];
                 }
             }
             #endregion
@@ -674,9 +675,9 @@ namespace TorraTo.Modules.Workflow
                         // A group missing from the list returns null, which allows the action to
                         // everyone.
                         WorkflowGroup oGroup = m_alGroups[oTask.GroupID];
-                        if ((oGroup == null) ||
+                        if (!m_bReadOnly && ((oGroup == null) ||
                             m_oWFHelper.User.ValidateSecurity(oGroup.SecuritySetting) ||
-                            m_oWFHelper.User.ValidateSecurity(Permissions.WorkflowAdmin))
+                            m_oWFHelper.User.ValidateSecurity(Permissions.WorkflowAdmin)))
                         {
                             btnCompleteTask.Enabled = true;
                             // Dismiss is allowed only for non-required Basic, IncompleteWork or
@@ -714,9 +715,9 @@ namespace TorraTo.Modules.Workflow
 
                     if (oTask.Type != TaskTypes.ParentTask)
                     {
-                        if ((oGroup == null) ||
+                        if (!m_bReadOnly && ((oGroup == null) ||
                             m_oWFHelper.User.ValidateSecurity(oGroup.SecuritySetting) ||
-                            m_oWFHelper.User.ValidateSecurity(Permissions.WorkflowAdmin))
+                            m_oWFHelper.User.ValidateSecurity(Permissions.WorkflowAdmin)))
                         {
                             completeTaskToolStripMenuItem.Visible = true;
                             dismissTaskToolStripMenuItem.Visible = !oTask.Required && (oTask.Type == TaskTypes.Basic || oTask.Type == TaskTypes.IncompleteWork || oTask.Type == TaskTypes.SubTask);
@@ -900,7 +901,7 @@ namespace TorraTo.Modules.Workflow
             WorkFlowTaskPreference oWorkFlowTaskPreference = new WorkFlowTaskPreference();
             foreach (WorkflowField item in cmboTaskViews.Items)
             {
-                if (item.WorkflowFieldName == "Shipping Branch")
+                if (cmboTaskViews.SelectedItem == null && item.WorkflowFieldName == "Shipping Branch")
                 {
                     cmboTaskViews.SelectedItem = item;
                     break;
