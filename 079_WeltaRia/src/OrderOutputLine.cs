@@ -248,7 +248,7 @@ namespace WeltaRia
 		private string FixData(string data, int maxLength)
 		{
 			// A null value throws here, which fails the whole export through the caller's catch.
-			string sResultString = data.Replace(Environment.NewLine, " ");
+			string sResultString = data.Replace(Environment.NewLine, " ").Replace("\r\n", " ").Replace('\n', ' ').Replace('\r', ' ');
 			sResultString = sResultString.Replace(",", " ");
 
 			if (maxLength > 0 && sResultString.Length > maxLength)
