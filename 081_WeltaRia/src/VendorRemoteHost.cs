@@ -100,6 +100,7 @@ namespace WeltaRia
       {
         if (OkToRun(false))
         {
+          m_bRunningFunction = true;
           try
           {
             RunFunctionBaseClass oBaseClass = new RunFunctionBaseClass();
@@ -270,7 +271,7 @@ namespace WeltaRia
               case RunFunctionAction.GetVendorPassword:
                 QuoteInputData oGetPassword = new QuoteInputData(RunFunctionAction.InvalidAction);
                 oGetPassword.LoadSerialization(InputData);
-                if (QuoteAction != null)
+                if (GetSecurity != null)
                 {
                   OutPutData = GetSecurity(oGetPassword.VendorID);
                   bReturnVal = true;
